@@ -1,0 +1,419 @@
+using System;
+using System.Collections.Generic;
+using Extreme.Mathematics;
+
+namespace Extreme.Collections
+{
+    /// <summary>
+    /// Implements an exact (dictionary-based) index.
+    /// </summary>
+    partial class ExactIndex<T> : Index<T>
+    {
+        /// <summary>
+        /// Initializes a new instance of the ExactIndex class.
+        /// </summary>
+        public ExactIndex()
+            : this(ElementType<T>.EqualityComparer)
+        {
+        }
+
+        /// <summary>
+        /// Initializes a new instance of the ExactIndex class.
+        /// </summary>
+        /// <param name="equalityComparer">An equality comparer.</param>
+        public ExactIndex(IEqualityComparer<T> equalityComparer)
+            : base(0)
+        {
+            // Ordering uses the element type's default comparer, which is separate from the
+            // equality comparer used for missing-value checks.
+            comparer = ElementType<T>.Comparer;
+            indexDictionary = new Dictionary<T, Int32>();
+            // A null comparer falls back to the element type's default.
+            this.equalityComparer = equalityComparer ?? ElementType<T>.EqualityComparer;
+        }
+
+        /// <summary>
+        /// Initializes a new instance of the ExactIndex class with the 
+        /// values from a specified sequence. 
+        /// </summary>
+        /// <param name="values">The values to use as keys.</param>
+        public ExactIndex(Index<T> values)
+            : base(0)
+        {
+            comparer = ElementType<T>.Comparer;
+            equalityComparer = ElementType<T>.EqualityComparer;
+            indexDictionary = new Dictionary<T, Int32>();
+            // values must also implement IList<T>, or this cast throws. Duplicates keep the
+            // position of their first occurrence, and missing values are indexed too.
+            CreateIndexes((IList<T>)values, false);
+        }
+
+        /// <summary>
+        /// Creates an index from a list of (possibly indirectly indexed) keys.
+        /// </summary>
+        /// <param name="keys">The keys.</param>
+        /// <returns>A newly created index.</returns>
+        /// <remarks>
+        /// The returned object can be written to, in which case additional new keys are
+        /// appended at the end to the newly created index, but not back to the collection
+        /// from which the keys are retrieved.
+        /// </remarks>
+        public static ExactIndex<T> Create(IList<T> keys)
+        {
+            // Passing false indexes missing values like any other key.
+            ExactIndex<T> newIndex = new ExactIndex<T>(ElementType<T>.EqualityComparer);
+            newIndex.CreateIndexes(keys, false);
+            return newIndex;
+        }
+
+        /// <inheritdoc />
+        public override Boolean TryLookup(T key, out Int32 index)
+        {
+            // This only reads the dictionary and never adds the key, unlike Lookup with
+            // ignoreMissing.
+            return indexDictionary.TryGetValue(key, out index);
+        }
+
+        /// <inheritdoc />
+        public override bool TryLookupNearest(T key, Direction direction, out Int32 index)
+        {
+            // The search runs on keyArray, which is in position order, so the result depends on
+            // that order.
+            bool got_keys = EnsureKeyArrayIsAvailable();
+            return IndexMath.FindNearest(keyArray, key, direction, out index);
+        }
+
+
+        /// <summary>
+        /// Looks up indexes from a collection of values.
+        /// </summary>
+        /// <param name="values">The values to look up.</param>
+        /// <returns>An array containing the index of each value.</returns>
+        public Int32[] GetIndexes(IList<T> values)
+        {
+            ExceptionHelper.CheckArgumentForNull(values, "values");
+
+            // Don't add new indexes, just look them up.
+            Int32[] indexes = new Int32[values.Count];
+            T[] keyArray;
+            // An array is accessed directly, avoiding interface calls in the loop.
+            if ((keyArray = values as T[]) != null)
+            {
+                for (Int32 i = 0; i < indexes.Length; ++i)
+                {
+                    indexes[i] = Lookup(keyArray[i]);
+                }
+            }
+            else
+            {
+                for (Int32 i = 0; i < indexes.Length; ++i)
+                {
+                    indexes[i] = Lookup(values[i]);
+                }
+            }
+            return indexes;
+        }
+
+        /// <summary>
+        /// Creates an index of a collection of values.
+        /// </summary>
+        /// <param name="values">The values to index.</param>
+        /// <param name="ignoreMissing">Whether missing values are left out of the index.</param>
+        /// <returns>An array containing the index of each value.</returns>
+        public Int32[] CreateIndexes(IList<T> values, Boolean ignoreMissing = true)
+        {
+            ExceptionHelper.CheckArgumentForNull(values, "values");
+
+            Int32[] indexes = new Int32[values.Count];
+            return CreateIndexes(values, ignoreMissing, indexes, 0);
+        }
+
+        /// <summary>
+        /// Creates an index of a collection of values, storing the result in
+        /// a pre-existing array, starting at a specified offset.
+        /// </summary>
+        /// <param name="values">The values to index.</param>
+        /// <param name="ignoreMissing">Whether missing values are left out of the index.</param>
+        /// <param name="indexes">The array that receives the indexes.</param>
+        /// <param name="indexesOffset">The position in <paramref name="indexes"/> of the first index.</param>
+        /// <returns><paramref name="indexes"/>.</returns>
+        public Int32[] CreateIndexes(IList<T> values, Boolean ignoreMissing, Int32[] indexes, Int32 indexesOffset)
+        {
+            ExceptionHelper.CheckArgumentForNull(values, "values");
+            ExceptionHelper.CheckArgumentForNull(indexes, "indexes");
+
+            // Count is read once, so values must not change size during the loop.
+            Int32 count = values.Count;
+            // Only the missing value is checked here. Any other new key gets the next position.
+            T missingValue = ElementType<T>.MissingValue;
+            IEqualityComparer<T> compare = equalityComparer;
+
+            for (Int32 i = 0; i < count; ++i)
+            {
+                T value = values[i];
+                Int32 key;
+                // A key already present keeps its first position, so duplicates map to the same
+                // index.
+                if (!indexDictionary.TryGetValue(value, out key))
+                {
+                    // Not found. Add it, unless it is a missing value to be left out.
+                    if (!ignoreMissing || !compare.Equals(value, missingValue))
+                        indexDictionary[value] = key = indexDictionary.Count;
+                    else
+                        key = -1;
+                }
+                // indexes must have room for indexesOffset + count entries.
+                indexes[indexesOffset + i] = key;
+            }
+
+            return indexes;
+        }
+
+        /// <summary>
+        /// Gets the length of the index.
+        /// </summary>
+        public override Int32 Length
+        {
+            // Missing values left out are not counted.
+            get { return indexDictionary.Count; }
+        }
+
+        /// <summary>
+        /// Gets an array of the elements of the index.
+        /// </summary>
+        internal T[] Keys
+        {
+            get
+            {
+                // Builds keyArray on first use.
+                EnsureKeyArrayIsAvailable();
+                return keyArray;
+            }
+        }
+
+        /// <summary>
+        /// Creates the array of keys if it is not present, or appends pending keys to it.
+        /// </summary>
+        /// <returns>true if the key array was created or extended; otherwise false.</returns>
+        bool EnsureKeyArrayIsAvailable()
+        {
+            // Positions run from 0 to Count - 1 with no gaps, so each key has a slot. For example,
+            // keys "a" at 0 and "b" at 1 give ["a", "b"].
+            if (keyArray == null)
+            {
+                // Create an array of available keys.
+                KeyValuePair<T, Int32> item;
+                keyArray = new T[indexDictionary.Count];
+                using (Dictionary<T, Int32>.Enumerator e = indexDictionary.GetEnumerator())
+                {
+                    while (e.MoveNext())
+                    {
+                        item = e.Current;
+                        keyArray[item.Value] = item.Key;
+                    }
+                }
+                return true;
+            }
+
+            // false means the array was already current.
+            if (missingKeys == null || missingKeys.Count == 0)
+                return false;
+
+            // Append missing keys.
+            lock (missingKeys)
+            {
+                T[] newKeyArray = keyArray;
+                Array.Resize(ref newKeyArray, newKeyArray.Length + missingKeys.Count);
+                missingKeys.CopyTo(newKeyArray, keyArray.Length);
+                keyArray = newKeyArray;
+                return true;
+            }
+        }
+
+        /// <summary>
+        /// Returns a compact representation of the index.
+        /// </summary>
+        /// <param name="writableIndexes">Whether the new index gets its own copies of the keys and the lookup dictionary.</param>
+        /// <returns>The compact representation.</returns>
+        public Index<T> GetCompactRepresentation(bool writableIndexes = true)
+        {
+            EnsureKeyArrayIsAvailable();
+
+            // When false, the returned index shares this index's array and dictionary, so later
+            // additions here are visible to it.
+            if (writableIndexes)
+                return Extreme.Collections.Index.Create<T>((T[])keyArray.Clone(), new Dictionary<T, Int32>(indexDictionary));
+            else
+                return Extreme.Collections.Index.Create<T>(keyArray, indexDictionary);
+        }
+
+        /// <summary>
+        /// Creates a copy of the index.
+        /// </summary>
+        /// <returns>A copy of the current instance.</returns>
+        public ExactIndex<T> Copy()
+        {
+            ExactIndex<T> copy = new ExactIndex<T>(this.equalityComparer);
+            // The copy gets its own array and dictionary. Pending missingKeys are not carried
+            // over.
+            copy.keyArray = keyArray == null ? null : (T[])keyArray.Clone();
+            copy.indexDictionary = new Dictionary<T, int>(indexDictionary);
+            return copy;
+        }
+
+        /// <summary>
+        /// Looks up the index of a key and adds it if not found.
+        /// </summary>
+        /// <param name="key">The key to look for.</param>
+        /// <param name="ignoreMissing">Whether a missing value is left out of the index.</param>
+        /// <returns>The index of the key, or -1 if the key is a missing value that was left out.</returns>
+        public Int32 Lookup(T key, Boolean ignoreMissing)
+        {
+            Int32 result;
+
+            if (indexDictionary.TryGetValue(key, out result))
+            {
+                return result;
+            }
+
+            // A new key gets position Count, which keeps positions dense and in insertion order.
+            if (!ignoreMissing || !equalityComparer.Equals(key, ElementType<T>.MissingValue))
+                return indexDictionary[key] = indexDictionary.Count;
+            else
+                return -1;
+        }
+
+        /// <summary>
+        /// Gets the value at a specified position in the array.
+        /// </summary>
+        public override T GetValue(Int32 index)
+        {
+            EnsureKeyArrayIsAvailable();
+            // An index outside 0 to Length - 1 throws from the array access.
+            return keyArray[index];
+        }
+    }
+
+    partial class ConstantIndex<T> : Index<T>
+    {
+        /// <summary>
+        /// Always holds exactly one key, at position 0.
+        /// </summary>
+        public ConstantIndex(T key) : base(1)
+        {
+            this.constantValue = key;
+        }
+
+        protected override int GetUniqueCount()
+        {
+            return 1;
+        }
+
+        /// <summary>
+        /// Gets a subset of indexes in them same order as listed.
+        /// </summary>
+        /// <param name="indexes">An enumerable list of indexes.</param>
+        /// <returns>An index with a subset of the indices.</returns>
+        public override Index<T> this[IList<Int32> indexes]
+        {
+            get
+            {
+                ExceptionHelper.CheckArgumentForNull(indexes, "indexes");
+
+                // Only position 0 exists, so any other requested index is rejected.
+                for (Int32 i = 0; i < indexes.Count; ++i)
+                    if (indexes[i] != 0)
+                        throw new ArgumentException();
+
+                // A single 0 returns this instance. Otherwise a new index repeats the constant
+                // once per request, including when the list is empty.
+                if (indexes.Count == 1)
+                    return this;
+                else
+                    // Create a standard index.
+                    return new SimpleExactIndex<T>(
+                        CollectionOperations.Create(indexes.Count, ValueFunction),
+                        false, false /* don't copy */);
+            }
+        }
+
+        /// <summary>
+        /// Gets the value at a specified position in the array.
+        /// </summary>
+        public override T GetValue(Int32 index)
+        {
+            if (index != 0)
+                throw new ArgumentOutOfRangeException("index");
+
+            return constantValue;
+        }
+
+        public override Boolean TryLookup(T key, out Int32 index)
+        {
+            // Uses Object.Equals, not the comparer that ExactIndex uses.
+            if (Object.Equals(key, constantValue))
+                index = 0;
+            else
+                index = -1;
+
+            return index == 0;
+        }
+
+        public override bool TryLookupNearest(T key, Direction direction, out int index)
+        {
+            bool greaterOK = false;
+            // Forward succeeds when key is at most the constant, Backward when it is at least the
+            // constant. Any other direction leaves greaterOK false and fails.
+            switch (direction)
+            {
+                case Direction.Forward:
+                    greaterOK = Operations<T>.LessThanOrEqual(key, constantValue);
+                    break;
+                case Direction.Backward:
+                    greaterOK = Operations<T>.GreaterThanOrEqual(key, constantValue);
+                    break;
+            }
+
+            if (greaterOK)
+                index = 0;
+            else
+                index = -1;
+            return greaterOK;
+        }
+
+        /// <summary>
+        /// Appends a value to the index, such that it can later be looked up.
+        /// </summary>
+        public override Index<T> Append(T value)
+        {
+            // Returns a new two-key index. This instance is unchanged.
+            return new SimpleExactIndex<T>(new T[] { constantValue, value }, false, false);
+        }
+
+        /// <summary>
+        /// Appends all values of another index (or 
+        /// sequence) to this one and returns a new
+        /// index.
+        /// </summary>
+        public override Index<T> Append(Index<T> other, Boolean verify)
+        {
+            T[] arr = new T[other.Length + 1];
+            arr[0] = this.constantValue;
+            // The constant comes first, so the keys of other start at position 1.
+            other.CopyTo(arr, 1);
+            return new SimpleExactIndex<T>(arr, false, false);
+        }
+
+
+        /// <summary>
+        /// Returns an enumerator that iterates through a collection.
+        /// </summary>
+        public override IEnumerator<T> GetEnumerator()
+        {
+            yield return constantValue;
+            yield break;
+        }
+
+        T ValueFunction(Int32 i) => constantValue; 
+    }
+}

@@ -1,0 +1,140 @@
+using System;
+using Extreme.Collections;
+using Extreme.Mathematics;
+using Extreme.Mathematics.LinearAlgebra;
+
+namespace Extreme.Mathematics.Generic.LinearAlgebra
+{
+    partial class LUDecompositionImplementation<A>
+    {
+        /// <summary>
+        /// Columns beyond the row count are not checked here; LUSolve works with RowCount as the
+        /// order.
+        /// </summary>
+        public override Vector<A> SolveInto(TransposeOperation operation, Vector<A> rightHandSide, Vector<A> result)
+        {
+            YF();
+            LinearOperator<A>.YF(rightHandSide, "rightHandSide");
+
+            //
+            // Check for dimension consistency
+            //
+            if (BaseMatrix.RowCount != rightHandSide.Length)
+            {
+                throw new DimensionMismatchException(
+                    DimensionType.Length, "rightHandSide", DimensionType.Row);
+            }
+
+            bool isReplaced = Factor(false);
+
+            //
+            // Check for singularity
+            //
+            if (IsSingular())
+            {
+                // A factoring done by this call, with writeBack false, still owns the storage, so
+                // it is returned to the matrix before throwing.
+                if (isReplaced)
+                {
+                    if (luMatrix.ElementOrder == MatrixElementOrder.RowMajor)
+                        luMatrix.YF(this.luStorage);
+                }
+                throw new MatrixSingularException();
+            }
+
+            //
+            // Assert validity of parameters
+            //
+            if (Object.ReferenceEquals(result, null))
+                result = Vector<A>.Create(rightHandSide.Length);
+            else if (result.Length != rightHandSide.Length)
+                GY.V("rightHandSide", "result");
+
+            //
+            // Solve the system
+            //
+            DenseVector<A> denseResult = result.AsDenseVector();
+            rightHandSide.CopyTo(denseResult);
+
+            int info = 0;
+            // The storage is fetched anew when the factors come from an earlier call.
+            if (!isReplaced)
+                this.luStorage = luMatrix.YF();
+            var storage = denseResult.YF();
+
+            CoreImplementations<A>.Decompositions.LUSolve(
+                operation, RowCount, 1, this.luStorage, (Array1D<int>)pivots.O, storage.AsArray2DFrom(0, result.Length), out info);
+            // The storage is always handed back to the matrix after solving.
+            luMatrix.YF(this.luStorage);
+            denseResult.YF(storage);
+
+            // The result's index is taken from the row index for a transposed solve and from the
+            // column index otherwise.
+            return denseResult.CopyTo(result).YF(result
+                .vx.DB(operation == TransposeOperation.Transpose ? BaseMatrix.RowIndex : BaseMatrix.ColumnIndex),
+                ArrayAttributes.None);
+        }
+
+        /// <summary>
+        /// Only the row count of rightHandSide is checked against the matrix.
+        /// </summary>
+        public override Matrix<A> SolveInto(TransposeOperation operation, Matrix<A> rightHandSide, Matrix<A> result)
+        {
+            YF();
+            LinearOperator<A>.YF(rightHandSide, "rightHandSide");
+            //
+            // Check for dimension consistency
+            //
+            if (BaseMatrix.RowCount != rightHandSide.RowCount)
+            {
+                throw YU.O("rightHandSide");
+            }
+
+            bool isReplaced = Factor(false);
+
+            //
+            // Check for singularity
+            //
+            if (IsSingular())
+            {
+                if (isReplaced)
+                {
+                    if (luMatrix.ElementOrder == MatrixElementOrder.RowMajor)
+                        luMatrix.YF(this.luStorage);
+                }
+                throw new MatrixSingularException();
+            }
+
+            //
+            // Assert validity of parameters
+            //
+            if (Object.ReferenceEquals(result, null))
+                result = Matrix<A>.Create(rightHandSide.RowCount, rightHandSide.ColumnCount);
+            else
+            {
+                if (result.RowCount != rightHandSide.RowCount)
+                    throw YU.O("rightHandSide", "result");
+                if (result.ColumnCount != rightHandSide.ColumnCount)
+                    throw YU.V("rightHandSide", "result");
+            }
+
+            //
+            // Solve the system
+            //
+            DenseMatrix<A> denseResult = result.AsDenseMatrix();
+            rightHandSide.CopyTo(denseResult);
+
+            int info = 0;
+            if (!isReplaced)
+                this.luStorage = luMatrix.YF();
+            var storage = denseResult.YF();
+
+            CoreImplementations<A>.Decompositions.LUSolve(
+                operation, RowCount, result.ColumnCount, this.luStorage, (Array1D<int>)pivots.O, storage, out info);
+
+            luMatrix.YF(this.luStorage);
+            denseResult.YF(storage);
+            return denseResult.CopyTo(result);
+        }
+    }
+}

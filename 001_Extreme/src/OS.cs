@@ -1,0 +1,88 @@
+namespace Extreme {
+    using System;
+    using Extreme.Mathematics;
+    using Extreme.Mathematics.LinearAlgebra;
+
+    class OS : UR {
+        public OS(IAB linearProgram) : base(linearProgram) { }
+
+        /// <summary>
+        /// Bound-flip ratio test: returns the row whose step limit is tighter than the variable's
+        /// own range, or -1 if flipping to the other bound is the binding move.
+        /// </summary>
+        public override int V(TR basis, int i, out OR newState) {
+            int rowWithMinimumUpperBound = -1;
+            var rowCount = basis.get_FB();
+
+            // Compute the quotient test
+            newState = OR.O;
+            var upperMinusLower = amg.brh[i] - amg.brg[i];
+            var boundMultiplier = (((SR)basis).FB(i) == OR.BB) ? -1 : 1;
+            var minimumUpperBound = upperMinusLower;
+            for (var k = 0; k < rowCount; k++) {
+                var denominator = amg.brm.GetValue(k) * boundMultiplier;
+                // Pivots with magnitude below 1e-3 are skipped to avoid unstable tiny divisors.
+                if (Math.Abs(denominator) < 1e-3)
+                    continue;
+
+                var newUpperLimit = (denominator < 0.0) ? (amg.brl.GetValue(k) - amg.brs.GetValue(k)) / denominator : (amg.brl.GetValue(k) - amg.brt.GetValue(k)) / denominator;
+                if (newUpperLimit < minimumUpperBound) {
+                    rowWithMinimumUpperBound = k;
+                    minimumUpperBound = newUpperLimit;
+                }
+            }
+
+            return rowWithMinimumUpperBound;
+        }
+
+        /// <summary>
+        /// Dual ratio test over the nonzeros of the pivot row. Columns at a bound whose slope has
+        /// the wrong sign, or is below 1e-7, cannot limit the step.
+        /// </summary>
+        public override int Z(TR basis, OR orientation, double tolerance, DenseVector B, SparseVector A, out double minUpper) {
+            OR[] states = ((SR)basis).O;
+            int rowWithMinimumIneligibility = -1;
+            double sigma = orientation == OR.BB ? 1 : -1;
+            minUpper = double.MaxValue;
+            var absoluteValueOfMostLimitedAp = 0.0;
+
+            foreach (IndexValuePair item in A.NonzeroComponents) {
+                int j = item.Index;
+                OR at = states[j];
+                double slope = sigma * item.Value;
+                switch (at) {
+                    case OR.Z:
+                        continue;
+                    case OR.AB:
+                        if (slope <= 1e-7)
+                            continue;
+                        break;
+                    case OR.BB:
+                        if (slope >= -1e-7)
+                            continue;
+                        break;
+                }
+                var upperMinusResidual = B.GetValue(j) / slope;
+
+                if (upperMinusResidual < minUpper) {
+                    minUpper = upperMinusResidual;
+                    rowWithMinimumIneligibility = j;
+                    absoluteValueOfMostLimitedAp = Math.Abs(slope);
+                }
+                else {
+                    // Near ties within 1e-12 prefer the larger |slope|, which gives a more stable
+                    // pivot.
+                    if (upperMinusResidual < minUpper + 1.0e-12) {
+                        if (Math.Abs(slope) > absoluteValueOfMostLimitedAp) {
+                            minUpper = upperMinusResidual;
+                            rowWithMinimumIneligibility = j;
+                            absoluteValueOfMostLimitedAp = Math.Abs(slope);
+                        }
+                    }
+                }
+            }
+
+            return rowWithMinimumIneligibility;
+        }
+    }
+}

@@ -1,0 +1,212 @@
+Imports System.Math
+
+Namespace BRAVATRO
+Partial Public NotInheritable Class ARIMA11
+
+	Private Sub FitModel()
+		' For example, orders 1, 1, 1, 1 with ModelType 12 give 1 + 12 + 1 + 12 = 26.
+		DataCount = ArOrder2 + IterationCount2 * ModelType + Differences + ArrayEnd * ModelType
+		RegressorCount = ConvergedFlag + ArrayStart * ModelType + Differences + ArrayEnd * ModelType
+		ReDim BackupVector(DataCount)
+		ReDim UpperLimits(RegressorCount)
+		Dim leadCount As Integer = Charting.MathHelper.ScaleValue(PaddingLength, 1)
+		SeasonalDifferenceOrder = leadCount
+		ReDim ReserveVector(SeasonalDifferenceOrder)
+		Charting.ArimaModule.ComputeMaPolynomial(SeasonalDifferenceOrder, ArOrder2, IterationCount2, Differences, ArrayEnd, ModelType, ConvergedFlag, ArrayStart, DataCount, RegressorCount, ArCoefficients2, ErrorsA, CoefficientsB, ErrorsB, ReserveVector, BackupVector, UpperLimits)
+		RemoveTrend()
+		FlagIndex = ForecastEnd
+		NumberOfParameters = DataCount + RegressorCount + 4
+		' Layout is NumberOfParameters + 1 leading slots, FlagIndex data points, then
+		' NumberOfParameters + 2 trailing slots.
+		DifferenceMode = NumberOfParameters + 1 + FlagIndex + NumberOfParameters + 2
+		ReDim CoefficientVector(DifferenceMode)
+		ReDim ForecastSeries(DifferenceMode)
+		ReDim MeanVector(DifferenceMode)
+		DiffCount = NumberOfParameters + 1
+
+		For OutlierCount = 1 To FlagIndex
+			If OutlierCount Mod 100 = 0 Then
+				Charting.AppHelpers.Tick()
+			End If
+			ColumnIndex = OutlierCount + DiffCount
+			If DifferenceCounter = 1 Or CountBuffer = 1 Then
+				CoefficientVector(ColumnIndex) = CopiedSeries(OutlierCount)
+			Else
+				CoefficientVector(ColumnIndex) = LogValues(OutlierCount)
+			End If
+		Next
+
+		Charting.ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, BackupVector, ErrorsA, UpperLimits, ErrorsB, 1, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, DataCount, RegressorCount, 0, 0, ConvergenceCode)
+		' On failure MissingCount is left unchanged.
+		If ConvergenceCode = -100 Then
+			HandleFitFailure()
+			Exit Sub
+		End If
+
+		LastPlotIndex = FlagIndex + PaddingLength
+		ReDim ResidualSeries(LastPlotIndex)
+		For OutlierCount = 1 To LastPlotIndex
+			ColumnIndex = OutlierCount + DiffCount
+			For ColIndex = 1 To DataCount
+				LagCount = ColumnIndex - ColIndex
+				' Inside the observed span the series value is used; past it, earlier results from
+				' this loop are fed back, so forecasts build on forecasts.
+				If LagCount <= FlagIndex + DiffCount Then
+					ResidualSeries(OutlierCount) = ResidualSeries(OutlierCount) + BackupVector(ColIndex) * CoefficientVector(LagCount)
+				Else
+					ResidualSeries(OutlierCount) = ResidualSeries(OutlierCount) + BackupVector(ColIndex) * ResidualSeries(OutlierCount - ColIndex)
+				End If
+			Next
+			For ColIndex = 1 To RegressorCount
+				LagCount = ColumnIndex - ColIndex
+				' Past the observed span no term is added, so future errors count as zero.
+				If LagCount <= FlagIndex + DiffCount Then
+					ResidualSeries(OutlierCount) = ResidualSeries(OutlierCount) - UpperLimits(ColIndex) * ForecastSeries(LagCount)
+				End If
+			Next
+		Next
+		Charting.AppHelpers.Tick()
+
+		' This adds back what RemoveTrend subtracted.
+		If CountBuffer = 1 Then
+			For ColumnIndex = 1 To LastPlotIndex
+				ResidualSeries(ColumnIndex) = ResidualSeries(ColumnIndex) + Intercept + Drift * SeasonPositions(ColumnIndex)
+			Next
+		ElseIf DifferenceCounter = 1 Then
+			For ColumnIndex = 1 To LastPlotIndex
+				ResidualSeries(ColumnIndex) = ResidualSeries(ColumnIndex) + Estimate
+			Next
+		End If
+
+		ReDim LowerLimits(LastPlotIndex)
+		ReDim PlotSizes(LastPlotIndex)
+		ReDim ErrorVector(leadCount)
+		ErrorVector(0) = ForecastValue
+		For ColumnIndex = 1 To leadCount
+			' The running sum gives the error variance at each lead. For example, ForecastValue 4
+			' and ReserveVector(1) 0.5 give 4 + 1 = 5, then a square root of about 2.236.
+			ErrorVector(ColumnIndex) = ErrorVector(ColumnIndex - 1) + ForecastValue * ReserveVector(ColumnIndex) * ReserveVector(ColumnIndex)
+		Next
+		Charting.AppHelpers.Tick()
+		For ColumnIndex = 1 To leadCount
+			ErrorVector(ColumnIndex) = Sqrt(ErrorVector(ColumnIndex))
+		Next
+
+		' For example, WeightSum 0.05 gives 0.975 before conversion.
+		BackcastValue = 1 - WeightSum / 2
+		DeltaValue = Charting.MathHelper2.ToAbsoluteValue(BackcastValue)
+		ReDim InputSeries(DataLength)
+		MeanAccumulator = 0
+		For OutlierCount = 1 To LastPlotIndex
+			' In-sample points use the one-step error. Later points use lead OutlierCount -
+			' FlagIndex, which reaches PaddingLength, so ErrorVector needs that many entries.
+			If OutlierCount <= FlagIndex Then
+				' LowerLimits gets the value plus the margin and PlotSizes the value minus it.
+				LowerLimits(OutlierCount) = ResidualSeries(OutlierCount) + DeltaValue * ErrorVector(1)
+				PlotSizes(OutlierCount) = ResidualSeries(OutlierCount) - DeltaValue * ErrorVector(1)
+			Else
+				LowerLimits(OutlierCount) = ResidualSeries(OutlierCount) + DeltaValue * ErrorVector(OutlierCount - FlagIndex)
+				PlotSizes(OutlierCount) = ResidualSeries(OutlierCount) - DeltaValue * ErrorVector(OutlierCount - FlagIndex)
+			End If
+			' Limits are formed before the power of 10 is taken, so they end up uneven around the
+			' value.
+			If LogScaleFlag = 1 Then
+				ResidualSeries(OutlierCount) = 10 ^ ResidualSeries(OutlierCount)
+				PlotSizes(OutlierCount) = 10 ^ PlotSizes(OutlierCount)
+				LowerLimits(OutlierCount) = 10 ^ LowerLimits(OutlierCount)
+			End If
+			If OutlierCount <= DataLength Then
+				If LogScaleFlag = 1 Then
+					InputSeries(OutlierCount) = 10 ^ LogValues(OutlierCount) - ResidualSeries(OutlierCount)
+				Else
+					InputSeries(OutlierCount) = LogValues(OutlierCount) - ResidualSeries(OutlierCount)
+				End If
+				MeanAccumulator += InputSeries(OutlierCount)
+			End If
+		Next
+		Charting.AppHelpers.Tick()
+		' Guards against division by zero when there is no data.
+		If DataLength > 0 Then
+			MeanAccumulator /= DataLength
+		End If
+		MissingCount = 1
+	End Sub
+
+	Private Sub EstimateTrend()
+		ConvergenceTolerance = 0
+		PreviousLikelihood = 0
+		For ColumnIndex2 = 1 To ObservationCount
+			CurrentLikelihood = CopiedSeries(ColumnIndex2)
+			CostValue = ColumnIndex2
+			ConvergenceTolerance += CostValue
+			PreviousLikelihood += CurrentLikelihood
+		Next
+		Charting.AppHelpers.Tick()
+		' ObservationCount must be positive; with zero these averages become NaN.
+		Estimate = PreviousLikelihood / ObservationCount
+		ConvergenceTolerance /= ObservationCount
+		StepSize = 0
+		HessianValue = 0
+		BaseValue = 0
+		For ColumnIndex2 = 1 To ObservationCount
+			CurrentLikelihood = CopiedSeries(ColumnIndex2) - Estimate
+			CostValue = ColumnIndex2 - ConvergenceTolerance
+			StepSize += CostValue * CurrentLikelihood
+			HessianValue += CostValue * CostValue
+			BaseValue += CurrentLikelihood * CurrentLikelihood
+		Next
+		Drift = 0
+		' With a single point the spread is zero, so drift stays 0 and the intercept equals the
+		' mean. For example, 2, 4, 6 give drift 2 and intercept 0.
+		If HessianValue > 0.000000001 Then
+			Drift = StepSize / HessianValue
+		End If
+		Intercept = Estimate - Drift * ConvergenceTolerance
+	End Sub
+
+	Private Sub RemoveTrend()
+		For ColumnIndex2 = 1 To ForecastEnd
+			' CountBuffer takes precedence. With neither flag set, CopiedSeries is left as it was.
+			If CountBuffer = 1 Then
+				CopiedSeries(ColumnIndex2) = LogValues(ColumnIndex2) - (Intercept + Drift * SeasonPositions(ColumnIndex2))
+			ElseIf DifferenceCounter = 1 Then
+				CopiedSeries(ColumnIndex2) = LogValues(ColumnIndex2) - Estimate
+			End If
+		Next
+	End Sub
+
+	Private Sub ApplyDifferencing()
+		Iteration = 1
+		For TrendOrder = 1 To Differences
+			DifferenceOnce()
+			' ErrorMessage must be empty on entry, or the loop stops after one pass.
+			If Len(ErrorMessage) > 0 Then
+				Exit Sub
+			End If
+		Next
+		Charting.AppHelpers.Tick()
+		Iteration = ModelType
+		' Seasonal passes use lag ModelType after all lag-1 passes.
+		For TrendOrder = 1 To ArrayEnd
+			DifferenceOnce()
+			If Len(ErrorMessage) > 0 Then
+				Exit Sub
+			End If
+		Next
+	End Sub
+
+	Private Sub DifferenceOnce()
+		' The count shrinks by the lag even when the length check then fails.
+		ObservationCount = ObservationCount - Iteration
+		If ObservationCount < ArOrder2 + ConvergedFlag + IterationCount2 + ArrayStart Then
+			ErrorMessage = Charting.StringTable2.GetText(807484)
+			Exit Sub
+		End If
+		For ColumnIndex2 = 1 To ObservationCount
+			' Writing upward in place is safe because index ColumnIndex2 + Iteration is read
+			' before it is overwritten; e.g. 5, 7, 10 at lag 1 becomes 2, 3.
+			CopiedSeries(ColumnIndex2) = CopiedSeries(ColumnIndex2 + Iteration) - CopiedSeries(ColumnIndex2)
+		Next
+	End Sub
+End Class
+End Namespace

@@ -1,0 +1,143 @@
+Imports Charting
+
+Namespace BRAVATRO
+Partial Public NotInheritable Class ARIMA11
+	Dim ExtraValues As Object()
+
+
+	Private Sub BuildNormalEquations()
+		'** Calculate DesignMatrix
+		ReDim DesignMatrix(ForecastLength, DifferenceMode)
+		For ColumnIndex = 1 To ForecastLength
+			' Each entry packs a block and a position as block*1000 + position, so 2003 means
+			' position 3 of ErrorsA. SubtractOffsets must decode it the same way.
+			BlockIndex = Int(RawSeries(ColumnIndex) / 1000)
+			ColumnIndex2 = RawSeries(ColumnIndex) - (BlockIndex * 1000)
+			Select Case BlockIndex
+				Case 1
+					PredictionValue = ArCoefficients2(ColumnIndex2)
+					ArCoefficients2(ColumnIndex2) = ArCoefficients2(ColumnIndex2) + CenterValue
+				Case 2
+					PredictionValue = ErrorsA(ColumnIndex2)
+					ErrorsA(ColumnIndex2) = ErrorsA(ColumnIndex2) + CenterValue
+				Case 3
+					PredictionValue = CoefficientsB(ColumnIndex2)
+					CoefficientsB(ColumnIndex2) = CoefficientsB(ColumnIndex2) + CenterValue
+				Case Else
+					PredictionValue = ErrorsB(ColumnIndex2)
+					ErrorsB(ColumnIndex2) = ErrorsB(ColumnIndex2) + CenterValue
+			End Select
+			' Runs the model with only the current parameter moved by CenterValue. Its output
+			' lands in AutocorrelationVector.
+			Call ArimaModule.ForwardBackwardPass(AutocorrelationVector, CoefficientVector, MeanVector, ArCoefficients2, ErrorsA, CoefficientsB, ErrorsB, ModelType, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, ConvergedFlag, IterationCount2, ArrayStart, ConvergenceCode)
+			AppHelpers.Tick()
+			' Exits without restoring the perturbed parameter or finishing DesignMatrix.
+			If ConvergenceCode = -100 Then HandleFitFailure() : Exit Sub
+
+			' Puts the saved value back before the next parameter is perturbed, so each row of
+			' DesignMatrix reflects exactly one changed parameter.
+			Select Case BlockIndex
+				Case 1
+					ArCoefficients2(ColumnIndex2) = PredictionValue
+				Case 2
+					ErrorsA(ColumnIndex2) = PredictionValue
+				Case 3
+					CoefficientsB(ColumnIndex2) = PredictionValue
+				Case Else
+					ErrorsB(ColumnIndex2) = PredictionValue
+			End Select
+
+			For ColIndex = 1 To DifferenceMode
+				' Forward difference against the unperturbed values in ForecastSeries. CenterValue
+				' must be nonzero.
+				DesignMatrix(ColumnIndex, ColIndex) = (ForecastSeries(ColIndex) - AutocorrelationVector(ColIndex)) / CenterValue
+			Next ColIndex
+		Next ColumnIndex
+		'** zero out CovarianceMatrix & find ScaleVector
+		ReDim CovarianceMatrix(ForecastLength, ForecastLength), ScaleVector(ForecastLength)
+		For ColumnIndex2 = 1 To DifferenceMode
+			For ColumnIndex = 1 To ForecastLength
+				ScaleVector(ColumnIndex) = ScaleVector(ColumnIndex) + DesignMatrix(ColumnIndex, ColumnIndex2) * ForecastSeries(ColumnIndex2)
+				' Only the upper triangle is summed here. The loop after this one mirrors it into
+				' the lower triangle.
+				For ColIndex = ColumnIndex To ForecastLength
+					CovarianceMatrix(ColumnIndex, ColIndex) = CovarianceMatrix(ColumnIndex, ColIndex) + DesignMatrix(ColumnIndex, ColumnIndex2) * DesignMatrix(ColIndex, ColumnIndex2)
+				Next ColIndex
+			Next ColumnIndex
+		Next ColumnIndex2
+		For ColumnIndex = 1 To ForecastLength
+			For ColIndex = 1 To ColumnIndex - 1
+				CovarianceMatrix(ColumnIndex, ColIndex) = CovarianceMatrix(ColIndex, ColumnIndex)
+			Next ColIndex
+		Next ColumnIndex
+	End Sub
+
+
+	Private Sub SubtractOffsets()
+		'** Subtract the parameter changes
+		For ColumnIndex = 1 To ForecastLength
+			BlockIndex = Int(RawSeries(ColumnIndex) / 1000)
+			ColumnIndex2 = RawSeries(ColumnIndex) - (BlockIndex * 1000)
+			Select Case BlockIndex
+				Case 1
+					' DeltaVector(i) belongs to the parameter named by RawSeries(i), the same
+					' ordering used to build DesignMatrix.
+					ArCoefficients2(ColumnIndex2) = ArCoefficients2(ColumnIndex2) - DeltaVector(ColumnIndex)
+				Case 2
+					ErrorsA(ColumnIndex2) = ErrorsA(ColumnIndex2) - DeltaVector(ColumnIndex)
+				Case 3
+					CoefficientsB(ColumnIndex2) = CoefficientsB(ColumnIndex2) - DeltaVector(ColumnIndex)
+				Case Else
+					ErrorsB(ColumnIndex2) = ErrorsB(ColumnIndex2) - DeltaVector(ColumnIndex)
+			End Select
+		Next ColumnIndex
+	End Sub
+
+
+	Private Sub WriteReport()
+		'** Output covariance matrix of estimates
+		ReportSettings.LayoutSettings.ReportStyle = ReportPageCount + 4
+		ForecastStart = 0
+		Document.FirstSectionTitle = 1
+		For ColumnIndex2 = 0 To ColumnIndex3
+			' ForecastStart is 0 whenever a page starts, so the title and column headers are
+			' written again on every page.
+			If ForecastStart = 0 Then
+				ForecastStart = 1
+				Document.TitleRuler = RulerList(1)
+				ReportPrinter.PrintReport(Document)
+				ReportPrinter.ApplyTabsToSelection(RulerList(1), Document)
+				ReportPrinter.SetPosition(Document, 1, 1)
+				ReportPrinter.WriteTitle(LabelTexts(2), 0, Document)
+				ReDim ExtraValues(4)
+				' At most four parameter headers fit. With fewer parameters, the remaining slots
+				' stay Nothing.
+				For ColumnIndex = 1 To 4
+					If ColumnIndex <= ForecastLength Then
+						ExtraValues(ColumnIndex) = HeaderLabels(ColumnIndex)
+					End If
+				Next ColumnIndex
+				ReportPrinter.ApplyTabsToSelection(RulerList(7), Document)
+				ReportPrinter.WriteCell(StringTable2.GetText(807781), 0, StringTable2.GetText(725614), 0, "", 0, Document)
+				ReportPrinter.WriteCell(StringTable2.GetText(528569), 0, StringTable2.GetText(725633), 0, StringTable2.GetText(725654), 0, ExtraValues(1), 0, ExtraValues(2), 0, ExtraValues(3), 0, ExtraValues(4), 0, Document)
+				ReportPrinter.SetPosition(Document, 0, 0)
+				ReportPrinter.AddSection(144, 2, SectionCount, SectionList)
+			End If
+			ReDim ExtraValues(4)
+			' ExtraValues holds only slots 1 to 4, so ColumnCount above 4 overflows it.
+			For ColIndex = 1 To ColumnCount
+				ExtraValues(ColIndex) = DataTable(ColIndex + 1, ColumnIndex2 + 1)
+			Next ColIndex
+			ReportPrinter.WriteCell(ColumnIndex2, 0, DataTable(1, ColumnIndex2 + 1), CellWidth, DataTable(0, ColumnIndex2 + 1), CellWidth, ExtraValues(1), CellWidth, ExtraValues(2), CellWidth, ExtraValues(3), CellWidth, ExtraValues(4), CellWidth, Document)
+			' Reaching MaxCount forces a new page and clears ForecastStart so the next row
+			' reprints the headers.
+			If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then ReportSettings.LayoutSettings.NewPage = -1 : ForecastStart = 0
+		Next ColumnIndex2
+		If Len(DisplayName) > 0 Then ReportPrinter.WriteCell(DisplayName, 0, Document)
+		If InterpolationFlag = 1 Then ReportPrinter.WriteCell(StringTable2.GetText(809017), 0, Document)
+		ReportPrinter.Commit(Document)
+	End Sub
+
+
+End Class
+End Namespace

@@ -1,0 +1,241 @@
+Option Strict Off
+Option Explicit On
+
+Imports Charting
+
+Namespace BRAVATRO
+Partial Public NotInheritable Class ARIMA11
+
+#Region "Data Dimensions"
+#End Region
+
+#Region "Report Definition"
+#End Region
+
+    Private Sub WriteCoefficientRows()
+        ' The summary is written before any coefficient rows.
+        WriteReportSummary()
+
+        For ColumnIndex = 1 To FirstLoopLimit
+            If ColumnIndex <= ArOrder2 Then
+                ForecastHorizon = ColumnIndex
+                SampleSize = 1
+                CoefficientFirst = ArCoefficients2(ColumnIndex)
+                ScaleFactor = PartialAutocorrelation(ColumnIndex)
+                LabelFirst = StringTable2.GetText(807618) & ForecastHorizon & StringTable2.GetText(36886)
+            Else
+                ' Indices past ArOrder2 are shifted into ErrorsA, e.g. ArOrder2 = 2 makes
+                ' ColumnIndex 3 read ErrorsA(1).
+                ForecastHorizon = ColumnIndex - ArOrder2
+                SampleSize = ModelType
+                CoefficientFirst = ErrorsA(ForecastHorizon)
+                ' PartialAutocorrelation holds the first block's standard errors at indices
+                ' 1..FirstLoopLimit.
+                ScaleFactor = PartialAutocorrelation(ColumnIndex)
+                LabelFirst = StringTable2.GetText(807625) & ForecastHorizon & StringTable2.GetText(36886)
+            End If
+            ' When ForecastHorizon is not positive, the statistic and probability from the
+            ' previous pass are written again unchanged.
+            If (ForecastHorizon > 0) Then
+                ' A non-positive standard error writes 0 for both the statistic and the
+                ' probability instead of dividing by it.
+                If ScaleFactor > 0 Then
+                    SigmaSquared = CoefficientFirst / ScaleFactor
+                    ' Two-sided normal probability for the ratio: 2*(1 - Phi(|z|)), so z = 1.96
+                    ' gives about 0.05 and z = 0 gives 1.
+                    ArCoefficientSum = 2 * (1 - MathHelper2.NormalCdf(System.Math.Abs(SigmaSquared)))
+                Else
+                    SigmaSquared = 0
+                    ArCoefficientSum = 0
+                End If
+            End If
+            ReportPrinter.WriteCell(LabelFirst, 0, CoefficientFirst, CellWidth, ScaleFactor, CellWidth, _
+                                    FormatHelpers.FormatNumber(SigmaSquared, StringTable2.GetText(804723)), CellWidth, _
+                                    FormatHelpers.FormatNumber(ArCoefficientSum, StringTable2.GetText(802553)), CellWidth, Document)
+        Next
+
+        For ColumnIndex = 1 To EndIndex
+            If ColumnIndex <= ConvergedFlag Then
+                MaOrder = ColumnIndex
+                ArOrder = 1
+                AicValue = CoefficientsB(ColumnIndex)
+                ' The second block's standard errors follow the first block's in the same array,
+                ' hence the FirstLoopLimit offset.
+                LogLikelihood = PartialAutocorrelation(ColumnIndex + FirstLoopLimit)
+                LabelSecond = StringTable2.GetText(807634) & MaOrder & StringTable2.GetText(36886)
+            Else
+                ' Indices past ConvergedFlag map into ErrorsB starting at 1.
+                MaOrder = ColumnIndex - ConvergedFlag
+                ArOrder = ModelType
+                AicValue = ErrorsB(MaOrder)
+                LogLikelihood = PartialAutocorrelation(ColumnIndex + FirstLoopLimit)
+                LabelSecond = StringTable2.GetText(807641) & MaOrder & StringTable2.GetText(36886)
+            End If
+            If LogLikelihood > 0 Then
+                PartialCorrTerm = AicValue / LogLikelihood
+                AutoCorrTerm = 2 * (1 - MathHelper2.NormalCdf(System.Math.Abs(PartialCorrTerm)))
+            Else
+                PartialCorrTerm = 0
+                AutoCorrTerm = 0
+            End If
+            ReportPrinter.WriteCell(LabelSecond, 0, AicValue, CellWidth, LogLikelihood, CellWidth, _
+                                    FormatHelpers.FormatNumber(PartialCorrTerm, StringTable2.GetText(804723)), CellWidth, _
+                                    FormatHelpers.FormatNumber(AutoCorrTerm, StringTable2.GetText(802553)), CellWidth, Document)
+        Next
+        ' All rows from both loops are committed in one step at the end.
+        ReportPrinter.Commit(Document)
+    End Sub
+
+    Private Sub FillValueMatrix()
+        ' Rows 0 and 1 of the column take BaseValueA and ConvergenceCode before any coefficients.
+        DataTable(0, ColumnIndex3 + 1) = BaseValueA
+        DataTable(1, ColumnIndex3 + 1) = ConvergenceCode
+        ' IterationCount is shared by all four loops, so at most four coefficients fill rows 2 to
+        ' 5 across all of them. Once it passes 4, every later loop exits on its first step.
+        IterationCount = 0
+        For ColumnIndex = 1 To ArOrder2
+            IterationCount = IterationCount + 1
+            If IterationCount > 4 Then Exit For
+            DataTable(IterationCount + 1, ColumnIndex3 + 1) = ArCoefficients2(ColumnIndex)
+        Next
+
+        For ColumnIndex = 1 To IterationCount2
+            IterationCount = IterationCount + 1
+            If IterationCount > 4 Then Exit For
+            DataTable(IterationCount + 1, ColumnIndex3 + 1) = ErrorsA(ColumnIndex)
+        Next
+
+        For ColumnIndex = 1 To ConvergedFlag
+            IterationCount = IterationCount + 1
+            If IterationCount > 4 Then Exit For
+            DataTable(IterationCount + 1, ColumnIndex3 + 1) = CoefficientsB(ColumnIndex)
+        Next
+
+        For ColumnIndex = 1 To ArrayStart
+            IterationCount = IterationCount + 1
+            If IterationCount > 4 Then Exit For
+            DataTable(IterationCount + 1, ColumnIndex3 + 1) = ErrorsB(ColumnIndex)
+        Next
+
+    End Sub
+
+#Region "Graphing"
+
+    Private Sub BuildPlotData()
+        Dim GraphData As ChartStructures.LabelSubstitutesType
+        Dim LinePlotLines() As ChartStructures.LinePlotLineDataType
+        Dim Cntr As Integer
+
+        Try
+            ' Arrays here are used from index 1; element 0 is left empty.
+            ReDim LinePlotLines(2)
+            For Cntr = 1 To 2
+                LinePlotLines(Cntr).NumGroups = 1
+                ReDim LinePlotLines(Cntr).Groups(1)
+            Next
+
+            LoopCounterA = 24
+
+            LoopCounterB = 25
+
+            For ColumnIndex2 = 1 To DataLength
+                If LogScaleFlag = 0 Then
+                    PlotY = LogValues(ColumnIndex2)
+                Else
+                    PlotY = 10 ^ LogValues(ColumnIndex2)
+                End If
+                LowerBound = SeasonPositions(ColumnIndex2)
+                ' -1.7E+308 marks a missing value, and such points are left off the chart.
+                If Not PlotY = -1.7E+308 Then
+                    KMPlotHelpers.AddPoint(LowerBound, PlotY, LinePlotLines(1).Groups(1))
+                    KMPlotHelpers.AddPoint(LowerBound, PlotY, LinePlotLines(2).Groups(1))
+                End If
+            Next
+
+            ' Points after DataLength also carry the PlotSizes and LowerLimits values for each
+            ' index.
+            For ColIndex = DataLength + 1 To LastPlotIndex
+                If Not ResidualSeries(ColIndex) = -1.7E+308 Then
+                    KMPlotHelpers.AddDataPoint(SeasonPositions(ColIndex), ResidualSeries(ColIndex), PlotSizes(ColIndex), LowerLimits(ColIndex), -1, LinePlotLines(1).Groups(1))
+                End If
+            Next
+
+            GraphData.Y = ModelLabel
+            GraphData.X = StringTable2.GetText(171937)
+            GraphData.T = StringTable2.GetText(808854) & GraphData.Y
+
+            Call KMPlotHelpers.Render(KMPlotHelpers.PlotKind.DualGroupPlain, MathHelper.ScaleValue(DataLength, LastPlotIndex), LinePlotLines, GraphData, LoopCounterA, LoopCounterB, _
+                           DifferenceOrder, NameList, ReportSections, OwnerPanel)
+        Catch ex As Exception
+            ErrorMessage = StringTable2.GetText(808871)
+        End Try
+    End Sub
+
+    Private Sub BuildResidualPlot()
+        Dim GraphData As ChartStructures.LabelSubstitutesType
+        Dim LinePlotLines() As ChartStructures.LinePlotLineDataType
+
+        Try
+            ReDim LinePlotLines(1)
+            LinePlotLines(1).NumGroups = 1
+            ReDim LinePlotLines(1).Groups(1)
+
+            LoopCounterA = 28
+            LoopCounterB = 29
+
+            ' One point per lag from 1 to MaxLag, with the lag number as the x value.
+            For ColumnIndex2 = 1 To MaxLag
+                Call KMPlotHelpers.AddPoint(ColumnIndex2, LagWeights(ColumnIndex2), LinePlotLines(1).Groups(1))
+            Next
+
+            GraphData.M = StringTable2.GetText(13672)
+            GraphData.T2 = GraphData.M
+            GraphData.Y = StringTable2.GetText(355783)
+            GraphData.T = GraphData.Y & StringTable2.GetText(268544) & GraphData.M
+            GraphData.X = StringTable2.GetText(735588)
+
+            Call KMPlotHelpers.Render(KMPlotHelpers.PlotKind.SingleGroupCentered, MaxLag, LinePlotLines, GraphData, LoopCounterA, LoopCounterB, _
+                           LinePlotCount, LabelList, ReportSections, OwnerPanel)
+        Catch ex As Exception
+            ErrorMessage = StringTable2.GetText(808932)
+        End Try
+    End Sub
+
+#End Region
+
+#Region " Partial AC and PAC Report"
+
+    Private Sub WriteFirstSection()
+        ' Nothing is written when DifferenceOrder is zero or negative.
+        If DifferenceOrder > 0 Then
+            ' Pending document content is committed before the sections are written.
+            ReportPrinter.Commit(Document)
+
+            ' PictureSizeFlag is 0 only when PeriodLength is zero and 1 otherwise.
+            If PeriodLength = 0 Then
+                Document.PictureSizeFlag = 0
+            Else
+                Document.PictureSizeFlag = 1
+            End If
+            Document.FirstSectionTitle = 1
+            Call ReportPrinter.WriteSections(DifferenceOrder, LabelTexts(30), 30, 30, 7, NameList, SectionCount, LabelTexts, RulerList, SectionList, Document)
+        End If
+    End Sub
+
+    Private Sub WriteSecondSection()
+        ' Nothing is written when LinePlotCount is zero or negative.
+        If LinePlotCount > 0 Then
+            ReportPrinter.Commit(Document)
+
+            If PeriodLength = 0 Then
+                Document.PictureSizeFlag = 0
+            Else
+                Document.PictureSizeFlag = 1
+            End If
+            Document.FirstSectionTitle = 1
+            Call ReportPrinter.WriteSections(LinePlotCount, LabelTexts(68), 68, 68, 7, LabelList, SectionCount, LabelTexts, RulerList, SectionList, Document)
+        End If
+    End Sub
+#End Region
+End Class
+End Namespace

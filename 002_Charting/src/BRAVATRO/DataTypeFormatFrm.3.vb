@@ -1,0 +1,219 @@
+Imports Charting
+
+Namespace BRAVATRO
+Partial Public NotInheritable Class DataTypeFormatFrm
+    Inherits System.Windows.Forms.Form
+
+#Region " Numeric Data Format "
+
+
+    ''' <summary>
+    ''' Rebuilds the preview labels for the selected mode and list entry. Any exception is caught
+    ''' and ignored, so the labels keep whatever this pass had set before the failure.
+    ''' </summary>
+    Private Sub RefreshFormatPreview()
+        'Updates the examples 
+
+        Dim fmtSTR As String
+        Dim FormatInfo As ValueModule.FormatRuleSet
+        Dim PosColor, NegColor, ZeroColor As System.Drawing.Color
+        Dim PosText, NegText, ZeroText As String
+        Dim PosVal, NegVal As Double
+        Dim DateVal As Date
+        Dim DatePosColor As System.Drawing.Color
+
+        Try
+            If rbNumeric.Checked Then
+                'Num Format
+                PosColor = System.Drawing.Color.Black
+                ' All three sample colours start black before ResolveConditionalFormat receives
+                ' them.
+                NegColor = PosColor
+                ZeroColor = PosColor
+
+                lblValue.Visible = True
+                lblValueExample.Visible = True
+                lblNumExampleLabel.Visible = True
+                lblNumExample.Visible = True
+                lblNeg.Visible = True
+                lblNegExample.Visible = True
+                lblZero.Visible = True
+                lblZeroExample.Visible = True
+
+                lblNumExampleLabel.Text = StringTable2.GetText(169437)
+                ' The example row sits 21 pixels below the zero row. Text mode moves it up to the
+                ' value row and date mode to the negative row, because the rows in between are
+                ' hidden there.
+                lblEx.Top = lblZero.Top + 21
+                lblExExample.Top = lblEx.Top
+
+                Select Case DefaultDisplayFormatLst.SelectedIndex
+                    Case 0
+                        'Alphas
+                        PosVal = 12345.678901234567
+                        NegVal = 0.98765432
+                        fmtSTR = StringTable2.GetText(24269)
+                    Case 1
+                        'Integer
+                        PosVal = 12345.678901234567
+                        NegVal = 0.98765432
+                        fmtSTR = AddIntegerPart(ThousandSepCB.Checked) + AddDecimalPart()
+                        AddNegativePart(fmtSTR)
+                    Case 2
+                        'Currency
+                        PosVal = 12345.678901234567
+                        NegVal = 0.98765432
+                        fmtSTR = StringTable2.GetText(171969) & AddDecimalPart()
+                        AddCurrencySym(fmtSTR)
+                        AddNegativePart(fmtSTR)
+                    Case 3
+                        'Percent
+                        PosVal = 12345.678901234567
+                        PosVal = 0.98765432
+                        fmtSTR = StringTable2.GetText(5584) & AddDecimalPart()
+                        AddPercentSym(fmtSTR)
+                        AddNegativePart(fmtSTR)
+                    Case 4
+                        'Scientific
+                        PosVal = 12345.678901234567
+                        fmtSTR = StringTable2.GetText(5584) & AddDecimalPart()
+                        AddExponentE(fmtSTR)
+                        AddNegativePart(fmtSTR)
+                    Case 5
+                        'Special
+                        PosVal = 123456789
+                        fmtSTR = AddSpecialFormat()
+                        ' This mode has no negative sample. The label is made visible again at the
+                        ' top of the next numeric refresh.
+                        lblNegExample.Visible = False
+                    Case 6
+                        'Custom
+                        PosVal = 12345.678901234567
+                        fmtSTR = txtCustomMask.Text
+                End Select
+
+                ' The mask must be parsed into FormatInfo before any sample is resolved, since all
+                ' three calls below read it.
+                Call SpreadHelpers.ParseConditionRules(fmtSTR, FormatInfo)
+
+                ' The same rule set is resolved for a positive value, its negation and zero, so
+                ' each sign gets its own section text and colour.
+                Call SpreadHelpers.ResolveConditionalFormat(PosVal, PosColor, PosText, FormatInfo)
+                Call SpreadHelpers.ResolveConditionalFormat(-PosVal, NegColor, NegText, FormatInfo)
+                Call SpreadHelpers.ResolveConditionalFormat(0.0, ZeroColor, ZeroText, FormatInfo)
+
+                ' Empty section text, or text whose upper case equals entry 171976, is replaced
+                ' with entry 171991, so Format always gets a non-empty mask.
+                If UCase(PosText) = StringTable2.GetText(171976) Or PosText = "" Then
+                    PosText = StringTable2.GetText(171991)
+                End If
+                If UCase(NegText) = StringTable2.GetText(171976) Or NegText = "" Then
+                    NegText = StringTable2.GetText(171991)
+                End If
+                If UCase(ZeroText) = StringTable2.GetText(171976) Or ZeroText = "" Then
+                    ZeroText = StringTable2.GetText(171991)
+                End If
+                lblNumExample.ForeColor = PosColor
+                lblNumExample.Text = Format(PosVal, PosText)
+
+                lblNegExample.ForeColor = NegColor
+                ' The negative sample is the negated positive value, so all three previews show
+                ' the same magnitude.
+                lblNegExample.Text = Format(-PosVal, NegText) '-PositiveVal
+
+                lblZeroExample.ForeColor = ZeroColor
+                lblZeroExample.Text = Format(0.0, ZeroText)
+
+                lblExExample.ForeColor = FormatInfo.ExpColor
+                lblValueExample.Text = CStr(PosVal)
+                ' The quick-pick buttons are only refreshed for list entries 0 to 4. Special and
+                ' custom leave their captions unchanged.
+                If DefaultDisplayFormatLst.SelectedIndex <= 4 Then
+                    cmdNumThou.Text = Format(1234.5678901234567, StringTable2.GetText(171998) & PosText)
+                    cmdNumCurr.Text = Format(1234.5678901234567, StringTable2.GetText(37187) & PosText & StringTable2.GetText(36886))
+                    cmdNumPmt.Text = Format(1234.5678901234567, StringTable2.GetText(171998) & PosText)
+                    cmdNumPct.Text = Format(1234.5678901234567, StringTable2.GetText(37187) & PosText & StringTable2.GetText(36886))
+                End If
+            ElseIf rbTxt.Checked Then
+                fmtSTR = StringTable2.GetText(24269)
+
+                'do turnoffs 
+                lblValue.Visible = False
+                lblValueExample.Visible = False
+                lblNumExampleLabel.Visible = False
+                lblNumExample.Visible = False
+                lblNeg.Visible = False
+                lblNegExample.Visible = False
+                lblZero.Visible = False
+                lblZeroExample.Visible = False
+
+                ' With every numeric row hidden, the example row takes the value row's place.
+                lblEx.Top = lblValue.Top
+                lblExExample.Top = lblEx.Top
+            ElseIf rbTD.Checked Then
+                'do date or time
+                DatePosColor = System.Drawing.Color.Black
+                ' A fixed sample date and time keeps the preview the same on every refresh.
+                DateVal = New Date(2002, 5, 22, 7, 32, 15)
+
+
+                lblValue.Visible = True
+                lblValueExample.Visible = True
+                lblNumExampleLabel.Visible = True
+                lblNumExample.Visible = True
+                lblNeg.Visible = False
+                lblNegExample.Visible = False
+                lblZero.Visible = False
+                lblZeroExample.Visible = False
+
+                lblNumExampleLabel.Text = StringTable2.GetText(172001)
+                lblEx.Top = lblNeg.Top
+                lblExExample.Top = lblEx.Top
+                lblValueExample.Text = Format(DateVal, StringTable2.GetText(171794))
+
+
+                Select Case DefaultDisplayFormatLst.SelectedIndex
+                    Case 0
+                        'Alpha
+                        fmtSTR = StringTable2.GetText(24269)
+                        lblNumExample.Text = Format(DateVal, StringTable2.GetText(171782))
+                    Case 1
+                        'Short Date
+                        fmtSTR = lblExample.Text
+                    Case 2
+                        'Medium
+                        fmtSTR = lblExample.Text
+                    Case 3
+                        'Long
+                        fmtSTR = lblExample.Text
+                    Case 4
+                        'Special
+                        fmtSTR = txtCustomMask.Text
+                End Select
+
+                Dim FormatDateTime As ValueModule.DateFormatStyle
+                Dim PosDateString As String
+                Call ExportHelpers.ParseConditions(fmtSTR, FormatDateTime)
+                Call SpreadHelpers.ResolveConditionalFormat(DateVal, DatePosColor, PosDateString, FormatDateTime)
+                ' A date mask equal to entry 24269, the text format, is swapped for entry 171782
+                ' so Format receives a date mask.
+                If PosDateString = StringTable2.GetText(24269) Then
+                    PosDateString = StringTable2.GetText(171782)
+                End If
+                lblNumExample.Text = Format(DateVal, PosDateString)
+
+                lblNumExample.ForeColor = DatePosColor
+                lblExExample.ForeColor = FormatDateTime.ExpColor
+            End If
+            ' Every branch ends by showing the mask it used here.
+            lblExample.Text = fmtSTR
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+
+#End Region
+
+End Class
+End Namespace

@@ -1,0 +1,311 @@
+Imports Charting
+Imports Charting.ImportSettings
+Imports RENLEVO1
+
+Namespace BRAVATRO
+Partial Public NotInheritable Class FilterEditFrmNew
+    Inherits System.Windows.Forms.Form
+
+    Friend Function EditFilter(ByVal Filter As FilterType, ByVal ColNum As Integer) As Boolean
+
+        AppHelpers.PositionForm(AppHelpers.FormPosition.CenterParent, AppContext.ChartFormFactory.GridForm, Me)
+
+        ' A positive value is a column number, and the condition on that column is preselected. A
+        ' value of -1 preselects the first free-expression condition instead.
+        _conditionCount = ColNum
+        _currentFilter = Filter.Clone
+        _savedFilter = Filter.Clone
+        Dim DRes As DialogResult = Me.ShowDialog
+        If DRes = System.Windows.Forms.DialogResult.OK Then
+            UpdateFilterFromGUI()
+        End If
+        ' A form shown with ShowDialog is only hidden when it closes, so it is released here and
+        ' this instance cannot be shown again.
+        Me.Dispose()
+        Return DRes
+    End Function
+
+    Friend Function EditStatement(ByRef pForm As Form, ByVal FStatement As String) As String
+        AppHelpers.PositionForm(AppHelpers.FormPosition.CenterParent, pForm, Me)
+
+        Me.Text = "Filter Cases Using Advanced Expression"
+        Me.lblInstructions.Text = "Enter a simple logical expression for filtering cases. The expression should be written using plain boolean algebra."
+        Me.lblCombine.Text = ""
+        Me.rbAnd.Text = "AND"
+        Me.rbOr.Text = "OR"
+        Me.rbAnd.Tag = 652
+        Me.rbOr.Tag = 652
+        Me.rbAnd.Left = lblCombine.Right + 25
+        Me.rbOr.Left = rbAnd.Left
+        Me.lblSelectComparison.Text = "Select The Comparison"
+        Me.lbFilterConditions.Tag = 654
+        _editorTag = "Note that you can use unary negation, !, on a variable that indicates all missing values."
+        Me.cmbVarName.LabelText = "Advanced Filter Expression"
+        Me.lblUseConstants.Text = "Use Currently Defined Constants"
+        Me.pnlAdvanced.Visible = False
+
+        ' The statement is split into conditions before the dialog opens, so the list filled
+        ' during layout already shows them.
+        ConditionChecker.ParseFilterString(FStatement, _currentFilter)
+
+        Dim DRes As DialogResult = Me.ShowDialog
+        Dim Result As String
+        If DRes = System.Windows.Forms.DialogResult.OK Then
+            ' Only OK returns the edited statement. Cancel returns the caller's text unchanged.
+            Result = Trim(_currentFilter.Statement)
+        Else
+            Result = FStatement
+        End If
+        Me.Dispose()
+        Return Result
+    End Function
+
+    Private Sub HandleFormLayout(ByVal sender As Object, ByVal e As System.EventArgs)
+        ' While this is False, HandleConditionSelected ignores selection changes caused by filling
+        ' the list, and LoadConditionList moves the tab contents into the panel. It is set back to
+        ' True at the end of layout.
+        _isDirty = False
+
+        btnRangeValue1.Image = DpiScaler.ResizeImage(btnRangeValue1.Image, 0.7, True)
+        ' Both range buttons share one image instance.
+        btnRangeValue2.Image = btnRangeValue1.Image
+        If ReportSettings.PlatformFlags.IsHighDpi Then
+            DpiScaler.ScaleForm(Me, False)
+            splitMain.SplitterDistance = DpiScaler.ScaleByDpi(splitMain.SplitterDistance)
+            btnImage1.Image = DpiScaler.ResizeImage(btnImage1.Image, 1.0, True)
+            btnImage2.Image = DpiScaler.ResizeImage(btnImage2.Image, 1.0, True)
+            btnImage3.Image = DpiScaler.ResizeImage(btnImage3.Image, 1.0, True)
+            btnImage4.Image = DpiScaler.ResizeImage(btnImage4.Image, 1.0, True)
+            ' Keeps the range buttons square and two pixels taller than the variable box.
+            btnRangeValue1.Height = CBxVars.Height + 2
+            btnRangeValue2.Height = btnRangeValue1.Height
+            btnRangeValue1.Width = btnRangeValue1.Height
+            btnRangeValue2.Width = btnRangeValue1.Width
+        End If
+
+        Me.LoadConditionList()
+
+        RichTextHelper.DisableBorderStyles(Me, RichTextHelper.AnchorMode.Default)
+        ToolTipHelper.SetControlTips(Me.ToolTip1, Me)
+        _isDirty = True
+
+    End Sub
+
+    Private Sub LoadConditionList()
+        If _isDirty = False Then
+
+            Dim TPage As System.Windows.Forms.TabPage
+            Dim TControl As Control
+            For Each TPage In tabFilters.Controls
+                For Each TControl In TPage.Controls
+                    pnlContents.Controls.Add(TControl)
+                Next
+            Next
+
+        End If
+
+        ' Set radio buttons
+        Select Case _currentFilter.ConditionCombineType
+            Case CombineType.And
+                Me.rbAnd.Checked = True
+            Case CombineType.Or
+                Me.rbOr.Checked = True
+        End Select
+
+        lbFilterConditions.Items.Clear()
+
+        If _currentFilter.NumConditions >= 1 Then
+            Dim OneGotIt As Boolean
+            ' Conditions are numbered from 1 and list box items from 0, so indexes are shifted by
+            ' one wherever the two meet.
+            _selectedConditionIndex = 1 ' Default
+            For VAR = 1 To _currentFilter.NumConditions
+                Dim ItemNum As Integer = lbFilterConditions.Items.Add(ConditionChecker.BuildFilterCondition(_currentFilter.Conditions(VAR), ConditionFormat.AsOneList))
+                ' Only the first matching condition is preselected. If none matches, condition 1
+                ' stays selected.
+                If _conditionCount > 0 And OneGotIt = False Then
+                    If UCase(_currentFilter.Conditions(VAR).VarName) = ReportSettings.ContinuousVarList(_conditionCount) Then
+                        _selectedConditionIndex = VAR
+                        OneGotIt = True
+                    End If
+                ElseIf _conditionCount = -1 And OneGotIt = False Then
+                    If _currentFilter.Conditions(VAR).ConditionType = ConditionKind.None2 Then
+                        _selectedConditionIndex = VAR
+                        OneGotIt = True
+                    End If
+                End If
+            Next VAR
+
+            ' Condition 3 becomes list index 2.
+            lbFilterConditions.SelectedIndex = _selectedConditionIndex - 1
+            RefreshConditionControls()
+        End If
+        UpdateOKButton()
+    End Sub
+
+    Private Sub HandleConditionSelected(ByVal sender As Object, ByVal e As System.EventArgs)
+
+        ' _isEditing blocks re-entry while the controls are refreshed or a list item is replaced,
+        ' since either can raise this event again.
+        If _isDirty And Not _isEditing Then
+
+            If _currentFilter.NumConditions >= 1 Then
+
+                If _selectedConditionIndex <> lbFilterConditions.SelectedIndex + 1 Then
+
+                    _isEditing = True
+
+                    _selectedConditionIndex = lbFilterConditions.SelectedIndex + 1
+
+                    ' With nothing selected, SelectedIndex is -1, which gives 0 here, so the first
+                    ' condition is used instead.
+                    If _selectedConditionIndex <= 0 Then
+                        _selectedConditionIndex = 1
+                    End If
+
+                    _isDirty2 = True
+
+                    RefreshConditionControls()
+                    _isEditing = False
+
+                End If
+
+            End If
+
+        End If
+
+    End Sub
+
+    Private Sub HandleConditionButtonClick(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim Message As String = ""
+        Dim MenuText As String
+
+        ' The sender's Text is compared with control Names, so each add button's Text must equal
+        ' its Name for a condition to be added.
+        MenuText = sender.Text
+
+        Select Case MenuText
+            Case btnAddCompare.Name, btnAddCompare2.Name
+                Dim Index As Integer
+                ' Cancelling the variable prompt leaves the filter and the list unchanged.
+                Select Case VarSelFrm.PromptForFilteredVariable(Index, _currentFilter, Me)
+                    Case System.Windows.Forms.DialogResult.OK
+                        ConditionChecker.AddCondition(_currentFilter, ConditionKind.Compare, ReportSettings.ContinuousVarNames(Index))
+                    Case Else
+                        Exit Sub
+                End Select
+            Case btnAddRange.Name, btnAddRange2.Name
+                Dim Index As Integer
+                Select Case VarSelFrm.PromptForFilteredVariable(Index, _currentFilter, Me)
+                    Case System.Windows.Forms.DialogResult.OK
+                        ConditionChecker.AddCondition(_currentFilter, ConditionKind.Range, ReportSettings.ContinuousVarNames(Index))
+                    Case Else
+                        Exit Sub
+                End Select
+            Case btnAddAdvanced.Name, btnAddAdvanced2.Name
+                ConditionChecker.AddCondition(_currentFilter, ConditionKind.None2, "")
+        End Select
+
+        Dim ActiveLb As ListBoxNC = lbFilterConditions
+        Dim I As Integer
+        ' Clears the constant checkboxes so the new condition starts with none chosen.
+        For I = 1 To Me.chkSelectConstants.Items.Count
+            chkSelectConstants.SetItemChecked(I - 1, False)
+        Next
+
+        ' Enter the one at the end.  It's the current one.
+        Dim ItemNum As Integer = ActiveLb.Items.Add(_currentFilter.Conditions(_currentFilter.NumConditions).ConditionString)
+        ' SaveCurrentCondition writes to the condition at _selectedConditionIndex, which must
+        ' point at the new last condition before the save below.
+        ActiveLb.SelectedIndex = ActiveLb.Items.Count - 1
+
+        SaveCurrentCondition()
+        UpdateOKButton()
+
+        ' Only the first button of each pair moves the focus. The Boolean that Focus returns is
+        ' not used.
+        Select Case MenuText
+            Case Me.btnAddCompare.Name
+                Dim CompleteVar As Boolean = Me.chkSelectConstants.Focus
+            Case Me.btnAddRange.Name
+                Dim consts As Boolean = CBxVars.Focus
+            Case Me.btnAddAdvanced.Name
+                Dim adv As Boolean = txtAdvanced.Focus
+        End Select
+
+
+        Exit Sub
+
+    End Sub
+
+    Private Sub SaveCurrentCondition()
+        Dim FilterString As String
+        ' _selectedConditionIndex must lie between 1 and NumConditions.
+        With _currentFilter.Conditions(_selectedConditionIndex)
+            Select Case .ConditionType
+                Case ConditionKind.Compare
+                    If Me.rbListAnd.Checked = True Then
+                        .ListLogic = LogicRule.And
+                    ElseIf Me.rbListOr.Checked Then
+                        .ListLogic = LogicRule.Or
+                    End If
+                    .ListValues = BuildFilterString()
+                    If .ListValues = "" Then
+                        .ConditionComplete = False
+                    Else
+                        .ConditionComplete = True
+                    End If
+
+                Case ConditionKind.Range
+                    ' Stores the list position of the operator, which is -1 when none is chosen.
+                    .RangeLogic1 = cmbRangeOper1.SelectedIndex
+                    .RangeValue1 = Me.CBxVars.Text
+                    .RangeLogic2 = cmbRangeOper2.SelectedIndex
+                    .RangeValue2 = Me.cmbConstantName.Text
+                    If Me.rbRangeAnd.Checked = True Then
+                        .RangeCombineType = CombineType.And
+                    ElseIf Me.rbRangeOr.Checked Then
+                        .RangeCombineType = CombineType.Or
+                    Else
+                        ' If neither radio button is checked, the range is stored as Not.
+                        .RangeCombineType = CombineType.Not
+                    End If
+                    ' One bound is enough for a range to count as complete.
+                    If .RangeValue1 = "" And .RangeValue2 = "" Then
+                        .ConditionComplete = False
+                    Else
+                        .ConditionComplete = True
+                    End If
+                    UpdateOKButton()
+                Case ConditionKind.None2
+                    .AdvancedString = Trim(txtAdvanced.Text)
+                    If .AdvancedString = "" Then
+                        .ConditionComplete = False
+                    Else
+                        .ConditionComplete = True
+                    End If
+            End Select
+
+            ' Set the string for displaying
+            .ConditionString = ConditionChecker.BuildFilterCondition(_currentFilter.Conditions(_selectedConditionIndex), ConditionFormat.AsNumberTwo)
+
+            ' Now update the filter string in the list box
+            FilterString = ConditionChecker.BuildFilterCondition(_currentFilter.Conditions(_selectedConditionIndex), ConditionFormat.AsOneList)
+            ' Needs a selected list item. The item is replaced only when its text differs, and
+            ' _isEditing is held meanwhile so the replacement is not treated as a new selection.
+            If _isEditing = False Then
+
+                With lbFilterConditions
+                    If .Items(.SelectedIndex) <> FilterString Then
+                        _isEditing = True
+                        .Items(.SelectedIndex) = FilterString
+                        _isEditing = False
+                    End If
+                End With
+            End If
+        End With
+
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,234 @@
+Imports FarPoint.Win.Spread.Model
+Imports FarPoint.Win.Spread
+Imports FarPoint.Win.Spread.CellType
+Imports TXTextControl
+Imports RENLEVO1
+Imports Charting
+
+
+Namespace BRAVATRO
+
+
+Partial Public NotInheritable Class GridForm
+   Inherits System.Windows.Forms.Form
+
+   Dim _scrollSyncActive As Boolean
+   Friend BaseHeight As Integer
+   Friend SavedLastRow As Integer
+   Dim _otherSheetColumnWidths As ValueModule.ColumnWidthState
+   Dim _columnState As ValueModule.ColumnWidthState
+
+   Friend Sub SetVarInfoShowing(ByVal Showing As Boolean)
+
+      VarInfoShowingFlag = Showing
+      If Showing Then
+         ' The flag stays False while the panel is rebuilt and is set True only after focus moves.
+         ' When collapsing, it is left False.
+         UpdateFPSVIShortFlag = False
+         CPnlShort.CurveMode = RENLEVO1.CornerCurveMode.UpperLeftLowerLeft
+         CPnlShort.Height = DpiScaler.ScaleHeight(31)
+         VarInfoButton.Image = DpiScaler.ResizeImage(ImageResources.Panel_Collapse_Dark, 1.0, True)
+         VariableInfoMenuItem.Checked = True
+         ShortVIBar.Visible = True
+         ToolTipHelper.SetToolTipText(ShortFSToolTip, VarInfoButton, ReportSettings.TipTexts(37))
+         GPnlVI.Panel1Collapsed = False
+         LayoutPanels(True)
+         If ViewMode = ImportSettings.ViewMode2.Primary Then
+            VariableInfoSheet.RowHeader.Columns(0).Width = TransposedSheet.RowHeader.Columns(0).Width
+            ' The flag is True only while this loop copies each column viewport's left column into
+            ' the short grid, and it is cleared right after.
+            _scrollSyncActive = True
+            Dim i As Integer
+            For i = 0 To DataSheetFPSpreadSheet.GetColumnViewportCount - 1
+               FPSpreadSheetShort.SetViewportLeftColumn(i, DataSheetFPSpreadSheet.GetViewportLeftColumn(i))
+            Next
+            _scrollSyncActive = False
+         Else
+            VariableInfoSheet.RowHeader.Columns(0).Width = FindRowLabelWidth
+            ' The info sheet's active column picks both the short grid's top row and the data
+            ' sheet's active row.
+            FPSpreadSheetShort.SetViewportTopRow(0, VariableInfoSheet.ActiveColumnIndex)
+            DataSheet.ActiveRowIndex = VariableInfoSheet.ActiveColumnIndex
+         End If
+         ' Focus is called for its effect. The result is not used.
+         Dim HasFocus As Boolean = FPSpreadSheetShort.Focus
+         UpdateFPSVIShortFlag = True
+      Else
+         UpdateFPSVIShortFlag = False
+         GPnlVI.Panel1Collapsed = True
+         PnlS0.Visible = False
+         CPnlShort.CurveMode = RENLEVO1.CornerCurveMode.UpperRightLowerRight
+         CPnlShort.Height = PnlMas.Height
+         VarInfoButton.Image = DpiScaler.ResizeImage(ImageResources.Panel_Expand_Dark, 1.0, True)
+
+         LayoutPanels(False)
+         ToolTipHelper.SetToolTipText(ShortFSToolTip, VarInfoButton, ReportSettings.TipTexts(36))
+         VariableInfoMenuItem.Checked = False
+         ShortVIBar.Visible = False
+         VariableInfoSheet.RowHeader.Columns(0).Width = FindRowLabelWidth
+         Dim HasFocus As Boolean = DataSheetFPSpreadSheet.Focus
+      End If
+
+   End Sub
+
+   Friend Sub SwitchSheet(ByVal Sheet As ImportSettings.ViewMode2)
+
+      ViewMode = Sheet
+      If Sheet = ImportSettings.ViewMode2.Primary Then
+         FPSpreadSheetShort.ActiveSheet = TransposedSheet
+         ' Rows and columns swap between the two sheets. The data sheet's active row becomes the
+         ' transposed sheet's active column, and the reverse in the other branch.
+         TransposedSheet.ActiveColumnIndex = DataSheet.ActiveRowIndex
+         ' An active data column of 10 maps to transposed row 0 rather than row 10.
+         If DataSheet.ActiveColumnIndex = 10 Then
+            TransposedSheet.ActiveRowIndex = 0
+         Else
+            TransposedSheet.ActiveRowIndex = DataSheet.ActiveColumnIndex
+         End If
+         VariableInfoSheet.RowHeader.Columns(0).Width = TransposedSheet.RowHeader.Columns(0).Width
+         ' Each view restores its own splitter position, the one ClampSplitter last recorded for
+         ' that view.
+         GPnlVI.SplitterDistance = CurrentLastRow
+         FPSpreadSheetShort.ZoomFactor = DefaultScale
+         Dim i As Integer
+         ' The loop bound is read once. Each pass adds or removes at most one column viewport,
+         ' then copies viewport i's preferred width and left column from the data grid.
+         For i = 0 To DataSheetFPSpreadSheet.GetColumnViewportCount() - 1
+            If DataSheetFPSpreadSheet.GetColumnViewportCount() > FPSpreadSheetShort.GetColumnViewportCount() Then
+               FPSpreadSheetShort.AddViewport(-1, i)
+            ElseIf DataSheetFPSpreadSheet.GetColumnViewportCount() < FPSpreadSheetShort.GetColumnViewportCount() Then
+               FPSpreadSheetShort.RemoveViewport(-1, i)
+            End If
+            FPSpreadSheetShort.SetViewportPreferredWidth(i, DataSheetFPSpreadSheet.GetViewportPreferredWidth(i))
+            FPSpreadSheetShort.ShowColumn(i, DataSheetFPSpreadSheet.GetViewportLeftColumn(i), HorizontalPosition.Left)
+         Next
+         UpdateFPSVIShortFlag = False
+         UpdateStatusLabels()
+         ToolTipHelper.SetToolTipText(ShortFSToolTip, PnlS0, ReportSettings.TipTexts(28))
+      Else
+         FPSpreadSheetShort.ActiveSheet = DataSheet
+         VariableInfoSheet.RowHeader.Columns(0).Width = FindRowLabelWidth()
+         DataSheet.ActiveColumnIndex = TransposedSheet.ActiveRowIndex
+         DataSheet.ActiveRowIndex = TransposedSheet.ActiveColumnIndex
+         GPnlVI.SplitterDistance = MaxRow
+         FPSpreadSheetShort.ZoomFactor = DefaultScale
+         FPSpreadSheetShort.ShowActiveCell(VerticalPosition.Nearest, HorizontalPosition.Nearest)
+         UpdateFPSVIShortFlag = True
+         UpdateStatusLabels()
+         ToolTipHelper.SetToolTipText(ShortFSToolTip, PnlS0, ReportSettings.TipTexts(29))
+      End If
+
+   End Sub
+
+   Private Sub LayoutPanels(ByVal Flag As Boolean)
+
+      If Flag Then
+         PnlS0.Visible = True
+         ' The width sums the visible panels plus a DPI-scaled margin. It must change together
+         ' with the PnlMas offset below.
+         TLPanel0.Width = CPnlShort.Width + PnlS0.Width + PnlMas.Width + DpiScaler.ScaleByDpi(12)
+         PnlMas.Left = PnlS0.Right + 2
+      Else
+         PnlS0.Visible = False
+         TLPanel0.Width = CPnlShort.Width + PnlMas.Width + DpiScaler.ScaleByDpi(9)
+         PnlMas.Left = CPnlShort.Right + 3
+      End If
+
+   End Sub
+
+   Private Sub ClampSplitter()
+
+        If ViewMode = ImportSettings.ViewMode2.Primary Then
+            If GPnlVI.SplitterDistance < PanelMinSize Then
+                GPnlVI.SplitterDistance = PanelMinSize
+            End If
+            ' The upper bound is applied last, so SavedLastRow wins if it is below PanelMinSize.
+            ' The other view has only a lower bound.
+            If GPnlVI.SplitterDistance > SavedLastRow Then
+                GPnlVI.SplitterDistance = SavedLastRow
+            End If
+            CurrentLastRow = GPnlVI.SplitterDistance
+        Else
+            If GPnlVI.SplitterDistance < NextRow Then
+                GPnlVI.SplitterDistance = NextRow
+            End If
+            MaxRow = GPnlVI.SplitterDistance
+        End If
+
+   End Sub
+
+   Friend Sub SetExtraRowVisible(ByVal Value As Boolean)
+
+      If Value Then
+         TransposedSheet.Rows(9).Visible = True
+         DataSheet.Columns(9).Visible = True
+         ' Row 9 of the transposed sheet and column 9 of the data sheet are shown or hidden
+         ' together. With 10 rows this gives 22*10+48 = 268 before DPI scaling, or 246 when one
+         ' row is hidden.
+         BaseHeight = DpiScaler.ScaleHeight(22 * TransposedSheet.RowCount + 48)
+         SavedLastRow = BaseHeight
+      Else
+         TransposedSheet.Rows(9).Visible = False
+         DataSheet.Columns(9).Visible = False
+         BaseHeight = DpiScaler.ScaleHeight(22 * (TransposedSheet.RowCount - 1) + 48)
+         SavedLastRow = BaseHeight
+      End If
+      ' Converts the zoom factor to a percentage, so 1.0 becomes 100.
+      ApplyZoom(DefaultScale * 100)
+
+   End Sub
+
+   Private Sub OnColumnWidthChanging(ByVal sender As Object, ByVal e As FarPoint.Win.Spread.ColumnWidthChangingEventArgs)
+
+        Dim ColumnWidthChange As ValueModule.ColumnWidthState
+        Dim i, j, m As Integer
+
+        ColumnWidthChange.NewWidth = e.Width
+        ColumnWidthChange.ColumnListNumber = e.ColumnList.Count
+        ' The upper bound is the count, so entries run from 1 to N and element 0 is never filled.
+        ReDim ColumnWidthChange.ColumnList(ColumnWidthChange.ColumnListNumber)
+      For i = 1 To ColumnWidthChange.ColumnListNumber
+         Dim CCEA As FarPoint.Win.Spread.ColumnWidthChangeExtents
+         CCEA = CType(e.ColumnList.Item(i - 1), FarPoint.Win.Spread.ColumnWidthChangeExtents)
+         ColumnWidthChange.ColumnList(i).FirstColumn = CCEA.FirstColumn
+         ColumnWidthChange.ColumnList(i).LastColumn = CCEA.LastColumn
+         ' Holds Last-First+1 widths, indexed from 0.
+         ReDim ColumnWidthChange.ColumnList(i).ColumnWidths(CCEA.LastColumn - CCEA.FirstColumn)
+         j = 0
+         For m = CCEA.FirstColumn To CCEA.LastColumn
+            ColumnWidthChange.ColumnList(i).ColumnWidths(j) = CInt(e.View.GetSheetView.Columns(m).Width)
+            j += 1
+         Next m
+      Next i
+      ' Any sheet other than DataSheet is stored as the other sheet's state.
+      If e.View.GetSheetView.SheetName = DataSheet.SheetName Then
+         _columnState = ColumnWidthChange
+      Else
+         _otherSheetColumnWidths = ColumnWidthChange
+      End If
+
+   End Sub
+
+   Public Function FindRowLabelWidth() As Integer
+
+      Dim TextDataMessage As String = CStr(ReportSettings.VariableInformationFPSSheetTextDataChangeMessage)
+      Dim LabelMessage As String = CStr(ReportSettings.SortColumnIndex)
+      Dim g As Graphics = Nothing
+      Try
+         g = Me.CreateGraphics
+         ' Each string is measured in its own grid's font with 4 pixels of padding, and the wider
+         ' one is used.
+         Dim SValueLength As Integer = CInt(g.MeasureString(TextDataMessage, DataSheetFPSpreadSheet.Font).Width + 4.0F)
+         Dim SLabelLength As Integer = CInt(g.MeasureString(LabelMessage, FPSpreadSheetShort.Font).Width + 4.0F)
+         FindRowLabelWidth = MathHelper.Max(SValueLength, SLabelLength)
+      Catch ex As Exception
+         ' Fall back to an estimate from the message length
+         FindRowLabelWidth = 25 + 7 * Len(TextDataMessage)
+      End Try
+      g.Dispose()
+
+   End Function
+
+End Class
+
+End Namespace

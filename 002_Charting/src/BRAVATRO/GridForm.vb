@@ -1,0 +1,114 @@
+Imports Charting
+
+Namespace BRAVATRO
+Partial Public NotInheritable Class GridForm
+	Inherits System.Windows.Forms.Form
+
+	Friend WithEvents _varInfoSpread As FarPoint.Win.Spread.FpSpread
+	Friend WithEvents _spread As FarPoint.Win.Spread.FpSpread
+
+	Friend WithEvents _formulaTextBox As System.Windows.Forms.RichTextBox
+	Friend WithEvents _formulaViewButton As RENLEVO1.ButtonNC
+	Friend WithEvents _varInfoButton As RENLEVO1.ButtonNC
+	Friend WithEvents _zoomPlusButton As RENLEVO1.ButtonNC
+	Friend WithEvents _zoomMinusButton As RENLEVO1.ButtonNC
+	Friend WithEvents _zoomPercentBox As RENLEVO1.ComboBoxNC
+
+	Public GrdFrmLoadedFlag As Boolean
+	Public VarInfoShowingFlag As Boolean
+
+	Private _lastSplitterDistance As Integer
+
+	'----------------------------------------------------------------
+	Private Sub HandleFormLoad(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+
+		'----------------------------------------------------------------
+		GrdFrmLoadedFlag = False
+
+		ToolTipHelper.SetTooltipsForm(ToolTip1, Me)
+
+		If ReportSettings.TestMode <> 0 Then
+			Me.Btn_TracerOms.AutoToolTip = False
+			Me._varInfoButton.AutoToolTip = False
+			Me.Btn_TracerOmets.AutoToolTip = False
+			Me.Btn_Cut1_Start.AutoToolTip = False
+			Me.Btn_Cut1_End.AutoToolTip = False
+		End If
+
+		DpiScaler.PosControlsX(Me, False)
+
+		If ReportSettings.PlatformFlags.UseDpiScaling Then
+			SplitContainer1.Panel1MinSize = DpiScaler.ScaleHeight(SplitContainer1.Panel1MinSize)
+			SplitContainer1.Panel1MinSize += 1
+
+			SplitContainer1.SplitterDistance = SplitContainer1.Panel1MinSize
+			SplitContainer1.SplitterIncrement = DpiScaler.ScaleHeight(SplitContainer1.SplitterIncrement)
+
+			EqTroubleShFreeToolbar.Height = 3
+			SidePanel.Height = ToolbarPanel.Height
+			SidePanel.Top = ToolbarPanel.Top
+
+			PlusMinusSplitPanel.Width = (_varInfoButton.Width * 5) + DpiScaler.ScaleByDpi(6)
+			PlusMinusSplitPanel.Height = SidePanel.Height
+			PlusMinusSplitPanel.Top = SidePanel.Top
+
+			With SidePanel
+				.Width = .Width + 5
+			End With
+			FV_DividerButtonOrange.Left = SidePanel.Right + 2
+		End If
+
+		' Equal minimum and maximum heights pin the divider to the toolbar height; a width of 0
+		' leaves the width unconstrained.
+		FV_DividerButtonOrange.MaximumSize = New Size(0, ToolbarPanel.Height)
+		FV_DividerButtonOrange.MinimumSize = New Size(0, ToolbarPanel.Height)
+
+		FV_DividerButtonOrange.Top = SidePanel.Top
+
+		' Starts one increment past the minimum panel size, e.g. 41 + 10 gives 51.
+		_lastSplitterDistance = SplitContainer1.Panel1MinSize + SplitContainer1.SplitterIncrement
+
+		' Moves the panel outside the visible area while leaving it in the form.
+		PanelCut1_Delete_End.Left = -1000
+
+		ConfigureSpreads()
+
+		ExportHelpers.ConfigureKeyBindings(_spread, True)
+		ExportHelpers.ConfigureKeyBindings(_varInfoSpread, True)
+
+		WireButtonHandlers()
+		InitializeMenus()
+
+		ResetFileInfo()
+
+		AppContext.ChartFormFactory.RichTextBoxForm.Close()
+
+		'----------------------------
+		DpiScaler.PosControlsY(Me, 1330, 886, 830, 530, "")
+
+		Me.SetPanelExpanded(CBool(DpiScaler.ReadKey(DpiScaler.ConfigScope.CurrentUser, Me.Name, StringTable2.GetText(264632), True, 500)))
+		Me.SetShowPrefixCharacters(CBool(DpiScaler.ReadKey(DpiScaler.ConfigScope.CurrentUser, Me.Name, StringTable2.GetText(264647), True, 500)))
+		Me.SetLocalize(CBool(DpiScaler.ReadKey(DpiScaler.ConfigScope.CurrentUser, Me.Name, StringTable2.GetText(264666), False, 500)))
+		Me.SetVarInfoShowing(CBool(DpiScaler.ReadKey(DpiScaler.ConfigScope.CurrentUser, Me.Name, StringTable2.GetText(264689), True, 500)))
+
+		' The saved sheet view is restored only when the variable info is showing, and defaults to
+		' mode 2.
+		If VarInfoShowingFlag = True Then Me.SwitchSheet(CType(DpiScaler.ReadKey(DpiScaler.ConfigScope.CurrentUser, Me.Name, StringTable2.GetText(264704), 2, 500), ImportSettings.ViewMode2))
+
+		' The zoom is stored as a factor, default 1.0, and applied as a percentage, so 1.25
+		' becomes 125.
+		Me.ApplyZoom(CSng(DpiScaler.ReadKey(DpiScaler.ConfigScope.CurrentUser, Me.Name, StringTable2.GetText(264727), 1.0F, 500)) * 100)
+		SyncZoomFromSheet()
+
+		LoadCutItem(ReportSettings.ViewOption = 1)
+
+		ReloadWorkbook()
+
+		_spread.Select()
+
+		GrdFrmLoadedFlag = True
+
+		Me.ResumeLayout()
+	End Sub
+End Class
+End Namespace

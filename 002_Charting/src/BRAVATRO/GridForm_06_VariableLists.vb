@@ -1,0 +1,388 @@
+Option Strict Off
+Option Explicit On
+
+Imports FarPoint.Win.Spread
+Imports FarPoint.Win
+Imports Charting
+
+
+Namespace BRAVATRO
+Partial Public NotInheritable Class GridForm
+    Inherits System.Windows.Forms.Form
+
+
+    ''' <summary>
+    ''' The cell value before the combo edit. It is compared with the combo text and handed to the
+    ''' undo action.
+    ''' </summary>
+    Private _previousEditText As Object
+    ''' <summary>
+    ''' True only while ApplyTextEdit is applying an undoable edit.
+    ''' </summary>
+    Private _isApplyingEdit As Boolean
+
+
+    Sub ResizeRowsColsAuto(ByRef ResizeType As Integer, Optional ByVal AllowMacroRecord As Boolean = False)
+
+        'Allows resizing of all spreadsheet columns.
+        'ResizeType: 0 = reset widths and heights, 1 or other = fit widths to contents
+        'AllowMacroRecord: If True, then the macro is recorded automatically. Set to False when using this subroutine
+        '  from with another subroutine.
+
+        Application.DoEvents()
+        Spr.SuspendLayout()
+
+        System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
+
+
+        Select Case ResizeType
+            Case 0
+                If AllowMacroRecord Then MacroRecorder.RecordMacro(5017)
+                Spr_Sheet.Columns(0, Spr_Sheet.ColumnCount - 1).ResetWidth()
+                Spr_Sheet.Rows(0, Spr_Sheet.RowCount - 1).ResetHeight()
+                Spr_VariableList.Columns(0, Spr_VariableList.ColumnCount - 1).ResetWidth()
+            Case Else
+                Dim UseShortest As Boolean
+                ' Type 1 fits without UseShortest; any type other than 0 or 1 fits with it.
+                If ResizeType = 1 Then
+                    If AllowMacroRecord Then MacroRecorder.RecordMacro(5018)
+                    UseShortest = False
+                Else
+                    If AllowMacroRecord Then MacroRecorder.RecordMacro(5019)
+                    UseShortest = True
+                End If
+
+                Spr_Sheet.Columns(0, Spr_Sheet.ColumnCount - 1).ResetWidth()
+                Spr_VariableList.Columns(0, Spr_VariableList.ColumnCount - 1).ResetWidth()
+                ' Columns are fitted one at a time using 1-based column numbers. The variable-list
+                ' widths copy the sheet widths so both stay aligned.
+                For i As Integer = 0 To ReportSettings.SortColumnIndex - 1
+                    ExportHelpers.SetStatusBox("Resizing column " & CStr(i + 1) & " of " & CStr(ReportSettings.SortColumnIndex), False, True)
+                    Spr_Sheet.Columns(i).Width = ExportHelpers.AutoFitColumnWidth(Spr_Sheet, i + 1, UseShortest, True, 0)
+                    Spr_VariableList.Columns(i).Width = Spr_Sheet.Columns(i).Width
+                Next i
+                ExportHelpers.SetStatusBox("Resizing rows", False, True)
+
+
+                Dim defaultRowHeight As Integer = Spr_Sheet.Rows.Default.Height
+                ' The height comes from row 0, never smaller than the default, and is applied to
+                ' every non-empty row. Max(..., 0) keeps the range valid when no rows are filled.
+                Dim rowHeight As Integer = MathHelper.Max(defaultRowHeight, Spr_Sheet.GetPreferredRowHeight(0, True))
+                Spr_Sheet.Rows(0, MathHelper.Max(Spr_Sheet.NonEmptyRowCount - 1, 0)).Height = rowHeight
+
+        End Select
+
+        ExportHelpers.SetStatusBox("", False, True)
+
+        Spr.ResumeLayout()
+
+    End Sub
+
+    Overloads Sub AddSpreadColumns(ByVal FirstCol As Integer, ByVal NumCols As Integer)
+
+        ' Adds columns to the current spreadsheet.
+
+
+        Dim LastCol As Integer = FirstCol + NumCols - 1
+        ' FirstCol is 1-based and FirstIndex is 0-based. The loop below runs FirstIndex to LastCol
+        ' - 1, which is NumCols columns. Example: FirstCol 3 and NumCols 2 give indices 2 and 3.
+        Dim FirstIndex As Integer = FirstCol - 1
+
+        Try
+            Spr_Sheet.AddColumns(FirstIndex, NumCols)
+            For I As Integer = FirstIndex To LastCol - 1
+                Dim cell As ValueModule.ComboCellType
+                cell = New ValueModule.ComboCellType("", I + 1)
+                Spr_Sheet.Columns(I).CellType = cell
+                Spr_Sheet.Columns(I).Editor = ColumnEditor
+            Next I
+
+
+            Spr_VariableList.AddColumns(FirstIndex, NumCols)
+            ' Notes hold one row per variable, so new columns become rows here.
+            Spr_VariableNotes.AddRows(FirstIndex, NumCols)
+
+        Catch eOutOfMemory As System.OutOfMemoryException
+            Dim Ret As DialogResult
+            Ret = MessageBox.Show(StringTable2.GetText(268580))
+        Catch eException As System.Exception
+            Dim Ret As DialogResult
+            Ret = MessageBox.Show(eException.Message)
+        End Try
+
+
+        ' The spans cover the whole column or row count, so they are rebuilt after every insert or
+        ' delete.
+        ConfigureSpanCells()
+
+
+        ReportSettings.SortColumnIndex = ReportSettings.SortColumnIndex + NumCols
+        ReDim Preserve ReportSettings.CurrVarName(ReportSettings.SortColumnIndex)
+        ReDim Preserve ReportSettings.CurrOneVar(ReportSettings.SortColumnIndex)
+        ReDim Preserve ReportSettings.CurrCol(ReportSettings.SortColumnIndex)
+        ' Walks downward from the new last index, so each source CurrCol(I - NumCols) is read
+        ' before it is overwritten. The ReDim above has already grown the arrays.
+        For I As Integer = ReportSettings.SortColumnIndex To LastCol Step -1
+            ReportSettings.CurrCol(I) = ReportSettings.CurrCol(I - NumCols)
+        Next I
+
+        Dim TempName As String
+        For I As Integer = FirstCol To LastCol
+            ' A block appended after the existing columns is named by its column number. Inserting
+            ' before existing columns uses a prefixed name passed through CheckTempName.
+            If FirstCol > ReportSettings.SortColumnIndex - NumCols Then
+                TempName = "" & CStr(I)
+            Else
+                TempName = "zzzz" & CStr(I)
+                CheckTempName(TempName)
+            End If
+
+            ExportHelpers.SaveVariableInfo(I, True, False, TempName, False)
+            ExportHelpers.ApplyCellChange("", ImportSettings.VariableField.ColumnSpan, I)
+        Next I
+
+        ExportHelpers.SaveVariableInfo(True)
+
+        If GrdFrmLoadedFlag Then ConditionChecker.ValidateConditions(False, True)
+
+        FormulaHelpers.ShiftRowIndices(FirstCol, NumCols)
+
+        If Not VarInfoShowingFlag Or ViewMode = ImportSettings.ViewMode2.Hidden Then
+            Spr_Sheet.RowHeader.Columns(0).Width = FindRowLabelWidth()
+            Spr_VariableNotes.RowHeader.Columns(0).Width = Spr_Sheet.RowHeader.Columns(0).Width
+        End If
+
+    End Sub
+
+    Overloads Sub AddSpreadRows(ByVal FirstRow As Integer, ByVal NumRows As Integer)
+
+        ' Converts the 1-based row to a 0-based index.
+        FirstRow = FirstRow - 1
+
+        Try
+            Spr_Sheet.AddRows(FirstRow, NumRows)
+
+        Catch eOutOfMemory As System.OutOfMemoryException
+            Dim Ret As DialogResult
+            Ret = MessageBox.Show(StringTable2.GetText(268753))
+        Catch eException As System.Exception
+            Dim Ret As DialogResult
+            Ret = MessageBox.Show(eException.Message)
+        End Try
+
+        ReportSettings.CurrNRow = ReportSettings.CurrNRow + NumRows
+        If Not VarInfoShowingFlag And ViewMode = ImportSettings.ViewMode2.Hidden Then Spr_Sheet.RowHeader.Columns(0).Width = FindRowLabelWidth()
+
+        ' The notes header always follows the sheet header width, even when it was not recomputed.
+        Spr_VariableNotes.RowHeader.Columns(0).Width = Spr_Sheet.RowHeader.Columns(0).Width
+
+    End Sub
+
+    Overloads Sub DeleteSpreadColumns(ByVal FirstCol As Integer, ByVal NumCols As Integer) 'handles multiple column deletes
+
+        Dim FormerVal As Boolean = GrdFrmLoadedFlag
+        ' Cleared while columns are removed, so code that checks GrdFrmLoadedFlag treats the form
+        ' as not loaded. It is restored at the end, and conditions are revalidated only if it was
+        ' set on entry.
+        GrdFrmLoadedFlag = False
+
+        Spr_Sheet.RemoveColumns(FirstCol - 1, NumCols)
+        Spr_VariableList.RemoveColumns(FirstCol - 1, NumCols)
+        Spr_VariableNotes.RemoveRows(FirstCol - 1, NumCols)
+
+        ConfigureSpanCells()
+
+        ReportSettings.SortColumnIndex = ReportSettings.SortColumnIndex - NumCols
+        ' Walks upward so each entry is read before it is overwritten. It must run before the
+        ' ReDim below shrinks the array. Example: with 7 columns and 2 deleted at 3, the count
+        ' becomes 5, and CurrCol(3..5) take CurrCol(5..7).
+        For I As Integer = FirstCol To ReportSettings.SortColumnIndex
+            ReportSettings.CurrCol(I) = ReportSettings.CurrCol(I + NumCols)
+        Next I
+        ReDim Preserve ReportSettings.CurrVarName(ReportSettings.SortColumnIndex)
+        ReDim Preserve ReportSettings.CurrOneVar(ReportSettings.SortColumnIndex)
+        ReDim Preserve ReportSettings.CurrCol(ReportSettings.SortColumnIndex)
+
+        ExportHelpers.SaveVariableInfo(True)
+
+        If FormerVal Then ConditionChecker.ValidateConditions(False, False)
+
+        FormulaHelpers.RemoveRowIndices(FirstCol, NumCols)
+        GrdFrmLoadedFlag = FormerVal
+
+    End Sub
+
+    Private Sub SyncColumnView(ByVal fromMainSpread As Boolean, ByVal column As Integer)
+
+        ' Keeps the variable info spread and the main spread scrolled to the same column.
+
+        If VarInfoShowingFlag Then
+
+            ' The flag stops re-entry while this call is scrolling the other spread. Sync happens
+            ' only in the Primary view mode.
+            If ViewMode = ImportSettings.ViewMode2.Primary And Not _scrollSyncActive Then
+                _scrollSyncActive = True
+                If fromMainSpread Then
+                    ' The viewport is taken from the spread that moved and applied to the other
+                    ' one, so both show the same left column.
+                    Spr_VarInfo.ShowColumn(column, Spr.GetViewportLeftColumn(column), HorizontalPosition.Left)
+                Else
+                    Spr.ShowColumn(column, Spr_VarInfo.GetViewportLeftColumn(column), HorizontalPosition.Left)
+                End If
+                Spr_VarInfo.Refresh()
+                Spr.Refresh()
+                _scrollSyncActive = False
+            End If
+
+        End If
+
+    End Sub
+
+    Private Sub ConfigureSpanCells()
+
+        Dim flagCell As ImportSettings.FlagCellType
+        Dim notesCell As ImportSettings.FlagCellType
+
+        With Spr_VariableList
+            .Cells(9, 0).ColumnSpan = .ColumnCount
+            flagCell = New ImportSettings.FlagCellType(True)
+            .Cells(9, 0).CellType = flagCell
+        End With
+
+        With Spr_VariableNotes
+            .Cells(0, 9).RowSpan = .RowCount
+            .Cells(0, 9).VerticalAlignment = CellVerticalAlignment.Top
+            notesCell = New ImportSettings.FlagCellType(False)
+            notesCell.WordWrap = True
+            .Cells(0, 9).CellType = notesCell
+        End With
+
+    End Sub
+
+    Private Sub CreateGoToColButton(ByVal ButtonSize As Double)
+
+        ' Scale is never below 1.
+        Dim Scale As Double = MathHelper.Max(ButtonSize, 1)
+        If Scale < 1 Then Scale = Scale * 0.9
+        Dim GoToButton As New CellType.ButtonCellType
+        With GoToButton
+            .ShadowSize = 0
+            .TextOrientation = TextOrientation.TextHorizontal
+            .Picture = DpiScaler.ResizeImage(ImageResources.Data_GoToCol, Scale, True)
+        End With
+        With Spr_VariableNotes
+            .Columns(10).CellType = GoToButton
+            .Columns(10).Font = New System.Drawing.Font("Arial", 7)
+            .Columns(10).VerticalAlignment = CellVerticalAlignment.Center
+        End With
+    End Sub
+
+    Private Sub ApplyTextEdit(ByVal sender As Object, ByVal e As System.EventArgs)
+
+        ' Called when the formula combobox is changed.
+
+        If Not CStr(_previousEditText) = Context_FormulaCombo.Text Then
+            Dim Sh As SheetView
+            Dim InSpread As FpSpread
+            If ActivePane = ImportSettings.EditTarget.Grid Then
+                InSpread = Spr
+            Else
+                InSpread = Spr_VarInfo
+            End If
+            Sh = InSpread.ActiveSheet
+            _isApplyingEdit = True
+            Dim cBefore As Object
+            If ActivePane = ImportSettings.EditTarget.Grid Then
+                ' Grid text is converted to the column's kind, with the column number 1-based.
+                ' Variable-info edits keep the raw text.
+                cBefore = SpreadHelpers.ConvertValueByKind(Context_FormulaCombo.Text, ExportHelpers.GetColumnKind(Sh.ActiveColumnIndex + 1))
+            Else
+                cBefore = Context_FormulaCombo.Text
+            End If
+
+            Dim Ac As New CellEditUndoAction(InSpread.ActiveSheet, Sh.ActiveRowIndex, Sh.ActiveColumnIndex, cBefore, _previousEditText, ("Formula " & FormatHelpers.EllipsisEval(Context_FormulaCombo.Text, True)))
+
+            ' The undo manager applies the edit. Variable-info edits then run the same follow-up
+            ' handlers as a direct cell change.
+            If Spr.UndoManager.PerformUndoAction(Ac) Then
+                If InSpread Is Spr_VarInfo Then
+                    If InSpread.ActiveSheet Is Spr_VariableList Then
+                        Dim args As New SheetViewEventArgs(Sh.ActiveRowIndex, Sh.ActiveColumnIndex, 1, 1)
+                        HandleCellChanged(Spr_VarInfo, args)
+                    Else
+                        Dim e1 As New SheetViewEventArgs(Sh.ActiveRowIndex, Sh.ActiveColumnIndex, 1, 1)
+                        FillRangeValues(Spr_VarInfo, e1)
+                    End If
+                End If
+
+                RefreshIfLoaded()
+
+            End If
+
+            If ActivePane = ImportSettings.EditTarget.Grid Then Sh.ActiveCell.HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.General
+
+            _isApplyingEdit = False
+            Sh = Nothing
+
+        End If
+        ' Reset on every call, even when the text did not change, so the next context menu shows
+        ' the panel items.
+        _cellSourceKind = ImportSettings.EditMode.EnableActiveEvent
+    End Sub
+
+    Private Sub ToggleSplitterPanel()
+
+        ' The panel counts as collapsed when the splitter sits at Panel1MinSize.
+        If spC0.SplitterDistance = spC0.Panel1MinSize Then
+            spC0.SplitterDistance = _lastSplitterDistance
+            FormulaViewButton.Image = DpiScaler.ResizeImage(ImageResources.Panel_Collapse_Dark, 1, True)
+
+            ToolTipHelper.MakeToolTip(RightFormulaPanelToolTip, FormulaViewButton, ReportSettings.Tooltips(35))
+            ShowLeftFormulaPanelMenu.Text = "Show Parent Node"
+        Else
+            ' The current distance is kept so that expanding restores it.
+            _lastSplitterDistance = spC0.SplitterDistance
+            spC0.SplitterDistance = spC0.Panel1MinSize
+            FormulaViewButton.Image = DpiScaler.ResizeImage(ImageResources.Panel_Expand_Dark, 1, True)
+
+            ToolTipHelper.MakeToolTip(RightFormulaPanelToolTip, FormulaViewButton, ReportSettings.Tooltips(34))
+            ShowLeftFormulaPanelMenu.Text = "Hide Parent Node"
+        End If
+
+        ' The menu item mirrors the button's image.
+        ShowLeftFormulaPanelMenu.Image = FormulaViewButton.Image
+
+    End Sub
+
+    Private Sub OnMenuOpening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+
+        ' The panel items match the splitter state. In the Disable and Ignore modes they are
+        ' hidden, and Context_Formula_Undo is left as it is.
+        Select Case _cellSourceKind
+            Case ImportSettings.EditMode.EnableActiveEvent
+                If spC0.SplitterDistance = spC0.Panel1MinSize Then
+                    Context_Formula_ShowPanel.Visible = True
+                    Context_Formula_HidePanel.Visible = False
+                    Context_Formula_Separator.Visible = True
+                    Context_Formula_Redo.Visible = True
+                Else
+                    Context_Formula_ShowPanel.Visible = False
+                    Context_Formula_HidePanel.Visible = True
+                    Context_Formula_Separator.Visible = True
+                    Context_Formula_Redo.Visible = True
+                End If
+                Context_Formula_Undo.Enabled = Context_FormulaCombo.CanUndo
+                Context_Formula_Redo.Enabled = Context_FormulaCombo.CanRedo
+            Case ImportSettings.EditMode.DisableEvent, ImportSettings.EditMode.IgnoreEvent
+                Context_Formula_ShowPanel.Visible = False
+                Context_Formula_HidePanel.Visible = False
+                Context_Formula_Separator.Visible = False
+                Context_Formula_Redo.Visible = False
+        End Select
+
+    End Sub
+
+End Class
+
+
+End Namespace

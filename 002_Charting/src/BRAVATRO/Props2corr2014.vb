@@ -1,0 +1,118 @@
+Namespace BRAVATRO
+Partial Public NotInheritable Class Props2corr2014
+
+	Private FormatMode As Integer
+	Private ReportTitle As String
+	Private Panel As PanelFrm
+	Private Caption As String
+	Private Footnote As String
+	Private Subtitle As String
+	Private Heading As String
+	Private _report As Charting.PlotData.HeType
+	Private _crossTab As Charting.CrossTabModule.CrossTab22Type
+	Private ColumnOptions As Charting.Context.ColumnOptionsType
+	Private CellGrid() As Charting.PlotData.VariableInfo
+	Private _rowValues() As Object
+	Private RowCount As Integer
+	Private Totals As Charting.Statistics.AnalysisInput
+	Private Tolerance As Double
+	Private Labels() As String
+	Private _rulers() As Charting.PlotData.RulerType
+	Private ColumnCount As Integer
+	Private SectionLists() As Charting.PlotData.SectionListType
+	Private Indices() As Integer
+	Private PageNumber As Integer
+	Private Offset As Integer
+	Private Scale As Double
+	Private Layout As Charting.PlotData.AnalysisRow
+	Private Names() As String
+	Private Units As String
+	Private Depth As Integer
+	Private IsEnabled As Boolean
+	Private MinWidth As Integer
+	Private MaxWidth As Integer
+	Private StartIndex As Integer
+	Private Widths() As Integer
+	Private Limit As Integer
+
+	Private Sub PopulateReport()
+
+		' A value above zero in cell 91 turns the column option on. Otherwise both column indices
+		' are set to 0.
+		If CellGrid(91).Values(0) > 0 Then
+			' The stored option is shifted up by one, so a stored 0 becomes column 1 and can't be
+			' confused with the off value of 0. For example, a stored 2 gives column 3.
+			Totals.ColumnIndex = CInt(CellGrid(43).Values(0) + 1)
+			Totals.InputValues.ColumnIndex = CInt(CellGrid(43).Values(0) + 1)
+		Else
+			Totals.ColumnIndex = 0
+			Totals.InputValues.ColumnIndex = 0
+		End If
+
+		' Abs keeps the tolerance non-negative, so an entry of -0.05 becomes 0.05. Totals and its
+		' InputValues get the same value and must be kept in step.
+		Totals.Threshold = System.Math.Abs(Charting.MathHelper.ReadDouble(CellGrid(44).Values(0)))
+		Totals.InputValues.Threshold = System.Math.Abs(Charting.MathHelper.ReadDouble(CellGrid(44).Values(0)))
+
+		With Totals
+			.VarianceFormat = Charting.FormatHelpers.FormatValue(CellGrid(457).Values(0), FormatMode)
+		End With
+
+		With Totals
+			.CovarianceFormat = Charting.FormatHelpers.FormatValue(CellGrid(456).Values(0), FormatMode)
+		End With
+
+		With Totals
+			.LabelFormat = Charting.FormatHelpers.FormatValue(CellGrid(20).Values(0), FormatMode)
+		End With
+
+		With Totals
+			.CountFormat = Charting.FormatHelpers.FormatValue(CellGrid(7).Values(0), FormatMode)
+		End With
+
+		With Totals
+			.MeanFormat = Charting.FormatHelpers.FormatValue(CellGrid(19).Values(0), FormatMode)
+		End With
+
+		With Totals
+			.DeviationFormat = Charting.FormatHelpers.FormatValue(CellGrid(20).Values(0), FormatMode)
+		End With
+
+		With Totals
+			.ConstantFormat = Charting.FormatHelpers.FormatValue(CellGrid(15).Values(0), FormatMode)
+		End With
+
+		' ColumnOptions reuses the format cells read for Totals above, so a changed cell index
+		' must be changed in both places. Only ColumnOptions gets the detail and summary formats.
+		With ColumnOptions
+			.VarianceFormat = Charting.FormatHelpers.FormatValue(CellGrid(457).Values(0), FormatMode)
+		End With
+
+		With ColumnOptions
+			.ConstantFormat = Charting.FormatHelpers.FormatValue(CellGrid(15).Values(0), FormatMode)
+		End With
+
+		With ColumnOptions
+			.CountFormat = Charting.FormatHelpers.FormatValue(CellGrid(7).Values(0), FormatMode)
+		End With
+
+		With ColumnOptions
+			.MeanFormat = Charting.FormatHelpers.FormatValue(CellGrid(19).Values(0), FormatMode)
+		End With
+
+		With ColumnOptions
+			.LabelFormat = Charting.FormatHelpers.FormatValue(CellGrid(20).Values(0), FormatMode)
+		End With
+
+		With ColumnOptions
+			.DetailFormat = Charting.FormatHelpers.FormatValue(CellGrid(508).Values(0), FormatMode)
+		End With
+
+		With ColumnOptions
+			.SummaryFormat = Charting.FormatHelpers.FormatValue(CellGrid(509).Values(0), FormatMode)
+		End With
+
+	End Sub
+
+End Class
+End Namespace

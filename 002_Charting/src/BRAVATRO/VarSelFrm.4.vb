@@ -1,0 +1,546 @@
+Imports Charting
+
+Namespace BRAVATRO
+    Partial Public NotInheritable Class VarSelFrm
+        Inherits System.Windows.Forms.Form
+
+#Region "Handlers"
+
+        ''' <summary>
+        ''' Draw handler for lstContinuous. Besides painting, it keeps the grid column selection in
+        ''' step with the list: a selected item adds its column and an unselected one removes it.
+        ''' Painting therefore changes grid state, so code that rearranges the lists sets
+        ''' _isUpdating first.
+        ''' </summary>
+        Private Sub DrawFirstListItem(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawItemEventArgs)
+            'This routine draws an item.
+
+            'Return if the item is not drawable.
+            If (e.Index < 0) Then
+                Return
+            End If
+
+            'Draw the background color depending on the selection.
+            Call e.DrawBackground()
+            Call e.DrawFocusRectangle()
+
+            'Declare the brush and font used to write the text.
+            Dim textBrush As New SolidBrush(Drawing.Color.Black)
+            Dim textFont As Font = e.Font
+
+            'Calculate what our image will be
+            Dim varname As String = CType(lstContinuous.Items(e.Index), String)
+            Dim imag As Image
+            Dim r As Rectangle
+            ' ColumnNames entry i names grid column i - 1, so vnum is the zero-based grid column.
+            ' A name not found in ColumnNames gives -2.
+            Dim vnum As Integer = Array.IndexOf(ColumnNames, varname) - 1
+            Dim searchIndex As Integer = PreviousSearchIndex(lstContinuous)
+            Dim itemSelected As Boolean = (String.Compare(e.State.ToString, DrawItemState.Selected.ToString) > 0)
+
+            If itemSelected Then
+                If textBrush.Color = Drawing.Color.Black Then
+                    textBrush.Color = Drawing.Color.White
+                End If
+
+                If Not _hasFilter Then
+                    'Only if the control is in focus and is not being updated
+                    If lstContinuous.Focused And Not _isUpdating Then
+                        If Not GridSheet.Models.Selection.IsSelected(0, vnum) Then
+                            'Select the variable if it is not selected
+                            GridSheet.Models.Selection.AddSelection(-1, vnum, -1, 1)
+
+                            If GridSheet.Models.Selection.Count = 1 Then
+                                'Scroll to make the selected column visible
+                                m_cellSelect(vnum, FarPoint.Win.Spread.HorizontalPosition.Center)
+                            Else
+                                'If there is more than one selection and the selection is not visible then
+                                'scroll so that it becomes visible
+                                If (vnum - 1) < Grid.GetViewportLeftColumn(0) Then
+                                    m_cellSelect(vnum - 1, FarPoint.Win.Spread.HorizontalPosition.Left)
+                                End If
+                                ' Same on the right: for vnum 20 with right column 21, 22 > 21
+                                ' puts column 21 at the right edge.
+                                If (vnum + 2) > Grid.GetViewportRightColumn(0) Then
+                                    m_cellSelect(vnum + 1, FarPoint.Win.Spread.HorizontalPosition.Right)
+                                End If
+                            End If
+                        ElseIf GridSheet.Models.Selection.Count = 1 And _isDirty Then
+                            m_cellSelect(vnum, FarPoint.Win.Spread.HorizontalPosition.Center)
+                        End If
+                    End If
+                End If
+            Else
+                If Not _isUpdating And Not _hasFilter Then
+                    If GridSheet.Models.Selection.IsSelected(0, vnum) Then
+                        'Deselect the variable if it is selected
+                        GridSheet.Models.Selection.RemoveSelection(-1, vnum, -1, 1)
+                        ' Records that a column was dropped, so the next sole selected item is
+                        ' recentered.
+                        _isDirty = True
+                    End If
+                End If
+            End If
+
+            ' Remembers the last index scrolled to, so the grid scrolls once per change rather
+            ' than on every repaint. The second list keeps its own value in _lastColumnIndex.
+            If Not (_columnCount = searchIndex) And Not _isUpdating And Not _hasFilter Then
+                _columnCount = searchIndex
+                m_cellSelect(searchIndex, FarPoint.Win.Spread.HorizontalPosition.Left)
+            End If
+
+            Dim varnum As Integer = 0
+
+            ' Items containing this marker text get varnum 0 and _moveBottomImage. The marker is
+            ' removed from the displayed name below.
+            If (InStr(varname, StringTable2.GetText(181313)) = 0) Then
+                varnum = 1
+            Else
+                varnum = 0
+            End If
+
+            ' Items that are also in lstCategories are drawn grey and get the checked image:
+            ' varnum 1 becomes 3 and 0 becomes 2.
+            If lstCategories.Items.Contains(varname) Then
+                If itemSelected Then
+                    textBrush.Color = Drawing.Color.FromArgb(HighlightTone, HighlightTone, HighlightTone)
+                Else
+                    textBrush.Color = Drawing.Color.FromArgb(120, 120, 120)
+                End If
+
+                If varnum = 1 Then
+                    varnum = 3
+                Else
+                    varnum = 2
+                End If
+            End If
+
+            Select Case varnum
+                Case Is = 0
+                    imag = _moveBottomImage
+                Case Is = 1
+                    imag = _markerImage
+                Case Is = 2, 3
+                    imag = _checkedHighlightImage
+            End Select
+
+            ' Without the item list box, every selected item gets the checked image and is
+            ' recorded in _searchText. Setting varnum to 3 keeps the image drawn under a filter.
+            If UseItemListBox = False And itemSelected Then
+                varnum = 3
+                imag = _checkedHighlightImage
+                _searchText = varname
+            End If
+
+            ' The division yields a Double that is rounded on assignment: a height of 20 and an
+            ' image of 15 give 2.5, which rounds to 2. imag is only assigned for varnum 0 to 3.
+            Dim ImagOffset As Integer = (e.Bounds.Height - imag.Height) / 2
+            r = New Rectangle(e.Bounds.X, e.Bounds.Y + ImagOffset, imag.Width, imag.Height)
+
+            ' While a filter is active, only varnum 3 items get an image.
+            If (Not _hasFilter) Or varnum = 3 Then
+                Call e.Graphics.DrawImage(imag, r)
+            End If
+
+            ' Text starts 15 DPI-scaled pixels right of the item edge, leaving room for the image.
+            Dim TextFromImage As Single = DpiScaler.ScaleByDpi(15)
+            Dim xstartimage As Single = e.Bounds.X + TextFromImage
+            Dim srcName As String = Replace(varname, StringTable2.GetText(181313), "")
+            ' The column number shown is one-based: vnum + 1.
+            Dim varcolname As String = StringTable2.GetText(50052) + CType(vnum + 1, String)
+
+            'DrawString with Vertical Alignment set to Center
+            Dim xstart, xsize As Single
+
+            Dim ystart As Single = e.Bounds.Y + ImagOffset
+            If ReportSettings.PlatformFlags.ShiftTextDown Then ystart = ystart + 1
+
+            Dim TextSize As Single
+
+            If ReportSettings.ShowColumnValues Then
+                'Draw the column name followed by the variable name
+                xstart = xstartimage
+                xsize = e.Bounds.Width - TextFromImage
+                Call e.Graphics.DrawString(varcolname, textFont, textBrush, New RectangleF(xstart, ystart, xsize, e.Bounds.Height))
+                xstart = xstartimage + _firstTextOffset
+                xsize = e.Bounds.Width - TextFromImage - _firstTextOffset
+                Call e.Graphics.DrawString(srcName, textFont, textBrush, New RectangleF(xstart, ystart, xsize, e.Bounds.Height))
+            Else
+                xstart = xstartimage
+                xsize = e.Bounds.Width - TextFromImage
+                Call e.Graphics.DrawString(srcName, textFont, textBrush, New RectangleF(xstart, ystart, xsize, e.Bounds.Height))
+            End If
+
+            If _isClosing Then
+                ' _itemLabels shares the ColumnNames index, hence vnum + 1.
+                If Me._itemLabels(vnum + 1) <> "" Then
+                    ' Measured before srcName is replaced by the bracketed label, so the label
+                    ' starts right after the name. xstart already includes _firstTextOffset when
+                    ' column names are shown.
+                    TextSize = Me.CreateGraphics.MeasureString(srcName, lstContinuous.Font).Width
+                    If itemSelected Then
+                        If textBrush.Color = Drawing.Color.Black Then
+                            textBrush.Color = Drawing.Color.White
+                        End If
+                    Else
+                        textBrush.Color = Drawing.Color.FromArgb(120, 120, 120)
+                    End If
+                    srcName = StringTable2.GetText(268981) + Me._itemLabels(vnum + 1) + StringTable2.GetText(177008)
+                    xstart = xstart + TextSize
+                    xsize = xsize - TextSize
+                    Call e.Graphics.DrawString(srcName, textFont, textBrush, New RectangleF(xstart, ystart, xsize, e.Bounds.Height))
+                End If
+            End If
+
+        End Sub
+
+        ''' <summary>
+        ''' Draw handler for lstCategories. It changes the grid selection only while lstContinuous
+        ''' lacks focus, so the two lists never both push their selection at once. Only the two
+        ''' marker images are used here, and no image is drawn while a filter is active.
+        ''' </summary>
+        Private Sub DrawSecondListItem(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawItemEventArgs)
+            'This routine draws an item.
+
+            'Return if the item is not drawable.
+            If (e.Index < 0) Then
+                Return
+            End If
+
+            'Draw the background color depending on the selection.
+            Call e.DrawBackground()
+            Call e.DrawFocusRectangle()
+
+            'Declare the brush and font used to write the text.
+            Dim textBrush As New SolidBrush(Drawing.Color.Black)
+            Dim textFont As Font = e.Font
+
+            'Calculate what our image will be
+            Dim varname As String = CType(lstCategories.Items(e.Index), String)
+            Dim imag As Image
+            Dim r As Rectangle
+            Dim vnum As Integer = Array.IndexOf(ColumnNames, varname) - 1
+            Dim searchIndex As Integer = PreviousSearchIndex(lstCategories)
+            Dim itemSelected As Boolean = (String.Compare(e.State.ToString, DrawItemState.Selected.ToString) > 0)
+
+            If itemSelected Then
+                If textBrush.Color = Drawing.Color.Black Then
+                    textBrush.Color = Drawing.Color.White
+                End If
+
+                If Not _hasFilter Then
+                    'Only if the first list is not in focus and no update is running
+                    If Not lstContinuous.Focused And Not _isUpdating Then
+                        If Not GridSheet.Models.Selection.IsSelected(0, vnum) Then
+                            'Select the variable if it is not selected
+                            GridSheet.Models.Selection.AddSelection(-1, vnum, -1, 1)
+
+                            If GridSheet.Models.Selection.Count = 1 Then
+                                'Scroll to make the selected column visible
+                                m_cellSelect(vnum, FarPoint.Win.Spread.HorizontalPosition.Center)
+                            Else
+                                'If there is more than one selection and the selection is not visible then
+                                'scroll so that it becomes visible
+                                If (vnum - 1) < Grid.GetViewportLeftColumn(0) Then
+                                    m_cellSelect(vnum - 1, FarPoint.Win.Spread.HorizontalPosition.Left)
+                                End If
+                                If (vnum + 2) > Grid.GetViewportRightColumn(0) Then
+                                    m_cellSelect(vnum + 1, FarPoint.Win.Spread.HorizontalPosition.Right)
+                                End If
+                            End If
+                        ElseIf GridSheet.Models.Selection.Count = 1 And _isDirty Then
+                            m_cellSelect(vnum, FarPoint.Win.Spread.HorizontalPosition.Center)
+                        End If
+                    End If
+                End If
+            Else
+                ' Deselection follows the same focus rule as selection above.
+                If Not lstContinuous.Focused And Not _isUpdating And Not _hasFilter Then
+                    If GridSheet.Models.Selection.IsSelected(0, vnum) Then
+                        'Deselect the variable if it is selected
+                        GridSheet.Models.Selection.RemoveSelection(-1, vnum, -1, 1)
+                        _isDirty = True
+                    End If
+                End If
+            End If
+
+            If Not (_lastColumnIndex = searchIndex) And Not _isUpdating And Not _hasFilter Then
+                _lastColumnIndex = searchIndex
+                m_cellSelect(searchIndex, FarPoint.Win.Spread.HorizontalPosition.Left)
+            End If
+
+            Dim varnum As Integer = 0
+
+            If (InStr(varname, StringTable2.GetText(181313)) = 0) Then
+                varnum = 1
+            Else
+                varnum = 0
+            End If
+
+            Select Case varnum
+                Case Is = 0
+                    imag = _moveBottomImage
+                Case Is = 1
+                    imag = _markerImage
+            End Select
+
+            Dim ImagOffset As Integer = (e.Bounds.Height - imag.Height) / 2
+            r = New Rectangle(e.Bounds.X, e.Bounds.Y + ImagOffset, imag.Width, imag.Height)
+
+            If Not _hasFilter Then
+                Call e.Graphics.DrawImage(imag, r)
+            End If
+
+            Dim TextFromImage As Single = DpiScaler.ScaleByDpi(15)
+            Dim xstartimage As Single = e.Bounds.X + TextFromImage
+            Dim srcName As String = Replace(varname, StringTable2.GetText(181313), "")
+            Dim varcolname As String = StringTable2.GetText(50052) + CType(vnum + 1, String)
+
+            'DrawString with Vertical Alignment set to Center
+            Dim xstart, xsize As Single
+
+            Dim ystart As Single = e.Bounds.Y + ImagOffset
+            If ReportSettings.PlatformFlags.ShiftTextDown Then ystart = ystart + 1
+
+            Dim TextSize As Single
+
+            If ReportSettings.ShowColumnValues Then
+                'Draw the column name followed by the variable name
+                xstart = xstartimage
+                xsize = e.Bounds.Width - TextFromImage
+                Call e.Graphics.DrawString(varcolname, textFont, textBrush, New RectangleF(xstart, ystart, xsize, e.Bounds.Height))
+                xstart = xstartimage + _lastTextWidth
+                xsize = e.Bounds.Width - TextFromImage - _lastTextWidth
+                Call e.Graphics.DrawString(srcName, textFont, textBrush, New RectangleF(xstart, ystart, xsize, e.Bounds.Height))
+            Else
+                xstart = xstartimage
+                xsize = e.Bounds.Width - TextFromImage
+                Call e.Graphics.DrawString(srcName, textFont, textBrush, New RectangleF(xstart, ystart, xsize, e.Bounds.Height))
+            End If
+
+            If _isClosing Then
+                If Me._itemLabels(vnum + 1) <> "" Then
+                    TextSize = Me.CreateGraphics.MeasureString(srcName, lstContinuous.Font).Width
+                    If itemSelected Then
+                        If textBrush.Color = Drawing.Color.Black Then
+                            textBrush.Color = Drawing.Color.White
+                        End If
+                    Else
+                        textBrush.Color = Drawing.Color.FromArgb(120, 120, 120)
+                    End If
+                    srcName = StringTable2.GetText(268981) + Me._itemLabels(vnum + 1) + StringTable2.GetText(177008)
+                    xstart = xstart + TextSize
+                    xsize = xsize - TextSize
+                    Call e.Graphics.DrawString(srcName, textFont, textBrush, New RectangleF(xstart, ystart, xsize, e.Bounds.Height))
+                End If
+            End If
+
+        End Sub
+
+        Private Sub RestoreSelectedItems(ByVal sender As Object, ByVal e As System.EventArgs)
+            'Save the original set of selected items.
+            Dim count As Integer = lstContinuous.SelectedIndices.Count
+            Dim items As String()
+            ' items is one-based, and slot 0 stays unused. With no selection both loops do
+            ' nothing.
+            ReDim items(count)
+            Dim i As Integer
+            For i = 1 To count
+                items(i) = lstContinuous.SelectedItems(i - 1)
+            Next i
+
+            ' The saved names are reselected after ClearItemList. IsReadOnly stays True for the
+            ' whole rebuild.
+            IsReadOnly = True
+            ClearItemList()
+
+            lstContinuous.BeginUpdate()
+            ' The handler is detached so that re-adding items does not raise SelectedIndexChanged
+            ' once per item.
+            RemoveHandler lstContinuous.SelectedIndexChanged, AddressOf lstContinuous_SelectedIndexChanged
+            For i = 1 To count
+                lstContinuous.SelectedItems.Add(items(i))
+            Next i
+            AddHandler lstContinuous.SelectedIndexChanged, AddressOf lstContinuous_SelectedIndexChanged
+
+            lstContinuous.EndUpdate()
+
+            IsReadOnly = False
+            ScrollToSelection()
+
+        End Sub
+
+        Private Sub ScrollToSelection(ByVal sender As Object, ByVal e As System.EventArgs)
+            ' _isUpdating keeps the draw handlers from editing the grid selection while items are
+            ' moved.
+            _isUpdating = True
+            Dim index As Integer
+            Dim list As ListBox = lstCategories
+            AppHelpers.MoveSelectedItems(list, 0)
+            SetSelectedVarsListBox(CType(list, RENLEVO1.ListBoxNC))
+            _isUpdating = False
+            UpdateButtonStates()
+            ' If the last item is selected, scroll so the lowest selected index is at the top.
+            For Each index In lstCategories.SelectedIndices
+                If index = lstCategories.Items.Count - 1 Then
+                    'Scroll to make the selected item visible
+                    lstCategories.TopIndex = lstCategories.SelectedIndex
+                End If
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' Sets the menu checks from the flags. Some checks are inverted: contLbl is checked when
+        ''' KeepSelection is False, and catLbl is checked when IsPreviewEnabled is False.
+        ''' </summary>
+        Private Sub UpdateMenuState(ByVal sender As Object, ByVal e As System.EventArgs)
+            If Not _hasFilter Then
+                If _allowMulti = True Then
+                    mnu_cntx_contLbl.Visible = False
+                    If _allowSingle Then
+                        mnu_cntx_catCodes.Checked = ShowHidden
+                    Else
+                        mnu_cntx_catCodes.Visible = False
+                    End If
+                Else
+                    mnu_cntx_catCodes.Visible = False
+                    mnu_cntx_contLbl.Checked = Not KeepSelection
+                End If
+            Else
+                mnu_cntx_contLbl.Visible = False
+                mnu_cntx_catCodes.Visible = False
+            End If
+
+            If UseItemListBox = True Then
+                mnu_cntx_catLbl.Checked = Not IsPreviewEnabled
+            Else
+                mnu_cntx_catLbl.Visible = False
+            End If
+
+            mnu_cntx_GrphHdr_ColLblAndVal.Checked = ReportSettings.ShowColumnValues
+
+            If Not _hideSecondaryMenu Then
+                mnu_cntx_varNL.Checked = _isClosing
+            Else
+                mnu_cntx_varNL.Visible = False
+            End If
+            ' The two layout items act as a pair, and exactly one of them is checked.
+            mnu_cntx_TwoColIn.Checked = Not (ReportSettings.IsAscending)
+            mnu_cntx_OneColIn.Checked = ReportSettings.IsAscending
+
+        End Sub
+
+        ''' <summary>
+        ''' sender must be a ToolStripMenuItem, or CType throws InvalidCastException. Toggles that
+        ''' change list content call InputValues(True). Display-only toggles just repaint, since the
+        ''' draw handlers read the flags.
+        ''' </summary>
+        Private Sub OnMenuItemClicked(ByVal sender As Object, ByVal e As System.EventArgs)
+            'This routine handles any customized menu clicks.
+            Dim nom As String = CType(sender, System.Windows.Forms.ToolStripMenuItem).Name
+
+            If (nom = mnu_cntx_contLbl.Name) Then
+                KeepSelection = Not (KeepSelection)
+                InputValues(True)
+            ElseIf (nom = mnu_cntx_catCodes.Name) Then
+                ShowHidden = Not (ShowHidden)
+                InputValues(True)
+            ElseIf (nom = mnu_cntx_catLbl.Name) Then
+                IsPreviewEnabled = Not (IsPreviewEnabled)
+                InputValues(True)
+            ElseIf (nom = mnu_cntx_GrphHdr_ColLblAndVal.Name) Then
+                'Toggle the display of column labels and values.
+                ReportSettings.ShowColumnValues = Not (ReportSettings.ShowColumnValues)
+                ' Header row 0 follows the same setting as the column names drawn in the lists.
+                GridSheet.ColumnHeader.Rows(0).Visible = ReportSettings.ShowColumnValues
+                lstContinuous.Refresh()
+                lstCategories.Refresh()
+            ElseIf (nom = mnu_cntx_varNL.Name) Then
+                _isClosing = Not (_isClosing)
+                lstContinuous.Refresh()
+                lstCategories.Refresh()
+            ElseIf (nom = mnu_cntx_TwoColIn.Name) Then
+                'Change from one column to two columns
+                ReportSettings.IsAscending = False
+                InputValues(True)
+            ElseIf (nom = mnu_cntx_OneColIn.Name) Then
+                'Change from two columns to one column
+                ReportSettings.IsAscending = True
+                InputValues(True)
+            End If
+        End Sub
+
+        Private Sub UpdateButtonStates(ByVal sender As Object, ByVal e As System.EventArgs)
+            Dim lst As RENLEVO1.ListBoxNC = lstCategories
+
+            'Enable the menu items based on whether items are selected or not.
+            mnuRemoveSelected.Enabled = (lst.SelectedItems.Count > 0)
+            mnuClearList.Enabled = (lst.SelectedItems.Count > 0)
+            mnuSortDescending.Enabled = (lst.SelectedItems.Count > 0)
+            mnuSortAscending.Enabled = (lst.SelectedItems.Count > 0)
+            ' Select All is disabled when every item is selected, which includes an empty list (0
+            ' = 0).
+            mnuSelectAll.Enabled = Not (lst.SelectedItems.Count = lst.Items.Count)
+
+            lst = Nothing
+        End Sub
+
+        Private Sub OnListMenuItemClicked(ByVal sender As Object, ByVal e As System.EventArgs)
+            'This routine handles the list's context menu clicks.
+            Dim count, vnum As Integer
+            Dim item As String
+            Dim nom As String = CType(sender, System.Windows.Forms.ToolStripMenuItem).Name
+
+            If (nom = mnuSelectAll.Name) Then
+                'Select the grid columns of the first hundred items in the list.
+                PrepareSelection()
+                ' DoEvents lets pending repaints, whose draw handlers edit the grid selection, run
+                ' before the selection is cleared and again before it is rebuilt.
+                Application.DoEvents()
+                GridSheet.Models.Selection.ClearSelection()
+                Application.DoEvents()
+                Dim lst As RENLEVO1.ListBoxNC = lstCategories
+                If lst.Items.Count > 0 Then
+                    vnum = Array.IndexOf(ColumnNames, lst.Items(0)) - 1
+                    ' Scrolls the first item's column to the left edge before selecting the
+                    ' columns.
+                    m_cellSelect(vnum, FarPoint.Win.Spread.HorizontalPosition.Left)
+                    count = 0
+                    For Each item In lst.Items
+                        count = count + 1
+                        ' count is raised before the test, so items 1 to 100 are selected and the
+                        ' rest are skipped.
+                        If count > 100 Then
+                            Exit For
+                        End If
+                        vnum = Array.IndexOf(ColumnNames, item) - 1
+                        If Not GridSheet.Models.Selection.IsSelected(0, vnum) Then
+                            GridSheet.Models.Selection.AddSelection(-1, vnum, -1, 1)
+                        End If
+                    Next
+                End If
+                lst = Nothing
+                UpdateButtonStates()
+            ElseIf (nom = mnuRemoveSelected.Name) Then
+                RemoveSelectedItems()
+            ElseIf (nom = mnuClearList.Name) Then
+                ClearItemList()
+                Dim hasFocus As Boolean = lstContinuous.Focus()
+            ElseIf (nom = mnuSortDescending.Name) Then
+                ' Blocks grid sync from the draw handlers while the items are reordered.
+                _isUpdating = True
+                SortListBoxItems(False)
+                _isUpdating = False
+                UpdateButtonStates()
+            ElseIf (nom = mnuSortAscending.Name) Then
+                _isUpdating = True
+                SortListBoxItems(True)
+                _isUpdating = False
+                UpdateButtonStates()
+            End If
+        End Sub
+
+#End Region
+
+    End Class
+End Namespace

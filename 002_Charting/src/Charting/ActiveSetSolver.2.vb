@@ -1,0 +1,264 @@
+Namespace Charting
+Partial Friend NotInheritable Class ActiveSetSolver
+
+#Region "Multiple Scat Plot Settings"
+    Private Sub BuildPlotParameters()
+        Dim WChk As Integer
+        Dim Plot_Index As Integer
+        Dim D As ChartStructures.SpInParmsType
+        Dim Plot() As ChartStructures.PlotArrayType
+
+        D.Formtype = BRAVATRO.Enums._FormType.ScatPlotFrm1
+
+        D.Overlay = 0
+        D.NumGroups = 1
+        ReDim D.GroupName(1)
+        D.GroupName(1) = StringTable2.GetText(118774)
+
+        D.Labels.G = StringTable2.GetText(26418)
+        D.Labels.T1 = ""
+        D.Labels.T2 = ""
+        D.Labels.XVarDataType = ValueModule.DataKind.Ascending2
+        D.Labels.YVarDataType = ValueModule.DataKind.Ascending2
+
+        Select Case Section
+            Case 2
+                Plot_Index = 155
+                WChk = 156
+                D.Labels.YVar = StringTable2.GetText(13672)
+                D.Labels.XVar = StringTable2.GetText(10246)
+                D.Labels.X = D.Labels.XVar
+                D.Labels.Y = D.Labels.YVar
+                D.Labels.T = D.Labels.Y & StringTable2.GetText(531230) & D.Labels.X
+                D.Labels.G = ""
+                D.OutMsg = StringTable2.GetText(960578)
+            Case 4
+                Plot_Index = 159
+                WChk = 160
+                D.Labels.YVar = StringTable2.GetText(13672)
+                D.Labels.XVar = StringTable2.GetText(529163)
+                D.Labels.X = D.Labels.XVar
+                D.Labels.Y = D.Labels.YVar
+                D.Labels.T = D.Labels.Y & StringTable2.GetText(531230) & D.Labels.X
+                D.Labels.G = ""
+                D.OutMsg = StringTable2.GetText(531241)
+            Case 5
+                Plot_Index = 163
+                WChk = 164
+                D.Labels.XVar = ExportHelpers.BuildLabel(ColumnSpan, 0, 0, ArgumentArray(ColumnIndex).VarNo)
+                D.Labels.YVar = StringTable2.GetText(13672)
+                D.Labels.X = D.Labels.XVar
+                D.Labels.Y = D.Labels.YVar
+                D.Labels.T = D.Labels.Y & StringTable2.GetText(531230) & D.Labels.X
+                D.Labels.G = ""
+                D.OutMsg = StringTable2.GetText(531294) & ColumnIndex.ToString
+                D.Labels.XVarDataType = ExportHelpers.GetVarType(ArgumentArray(ColumnIndex).VarNo)
+        End Select
+        D.VariableLabels = ColumnSpan
+
+        D.EditInteractive = CInt(Entries(WChk).List(0)) 'XY_Interactive
+        D.PlotSubType = Entries(Plot_Index).XY_PlotSubType
+        D.ShowRadiusPct = Entries(Plot_Index).XY_Showradiuspct
+        D.ShowAlpha = Entries(Plot_Index).XY_ShowAlpha
+        D.ShowNoInt = Entries(Plot_Index).XY_ShowNoInt
+
+        Revision = 0
+        D.NumRows = LastIndex
+        ReDim Plot(D.NumRows)
+        For Version = 1 To LastIndex
+            ' Cases whose value is missing are skipped. Revision counts only the points kept, so
+            ' Plot is filled densely from 1.
+            If RawValues(Version) <> -1.7E+308 Then
+                Revision = Revision + 1
+                With Plot(Revision)
+                    ' The point label is the case number, not the position in Plot.
+                    .Text = Version.ToString
+                    .W = 1
+                    .F = 1
+                    .Group = 1
+                    Select Case Section
+                        Case 2
+                            Plot(Revision).Y = RawValues(Version)
+                            ' This plot uses the case number itself as X.
+                            Plot(Revision).X = Version
+                        Case 4
+                            Plot(Revision).Y = RawValues(Version)
+                            Plot(Revision).X = MarkerArray(Version)
+                        Case 5
+                            ' Row must be set before GetRowValue, which reads the value at that
+                            ' row.
+                            ArgumentArray(ColumnIndex).Row = Version
+                            Plot(Revision).Y = RawValues(Version)
+                            Plot(Revision).X = ExportHelpers.GetRowValue(ArgumentArray(ColumnIndex))
+                    End Select
+                End With
+            End If
+        Next Version
+        AppHelpers.Tick()
+        If Revision > 0 Then
+            ' Plot was sized for every row. NumRows is cut to the points actually filled, and
+            ' nothing is shown when every case is missing.
+            D.NumRows = Revision
+            ChartHelpers.ShowScatterPlot(D, Plot, Dimension, Headers, Entries(Plot_Index).List(0), Panel)
+        End If
+    End Sub
+
+    Private Sub ComputeCorrelation()
+        ExportHelpers.ApplyRowValues(CurrentIndex, ArgIndex, ArgumentArray, Cells, Anchor)
+        ModeFlag = 0
+
+        For ErrorCount = 1 To Mode3
+            ' The value is copied before the check, so Buffer can hold the sentinel at the slot
+            ' that stops the loop.
+            Buffer(ErrorCount) = CDbl(Cells(Lengths(ErrorCount)))
+            ' -1.7E+308 marks a missing value. ModeFlag 1 flags the case and later variables are
+            ' not read.
+            If Cells(Lengths(ErrorCount)) = -1.7E+308 Then
+                ModeFlag = 1
+                Exit For
+            End If
+        Next ErrorCount
+
+        If GroupCount > 0 Then
+            For PosX = 1 To GroupCount
+                Residuals(PosX) = 0
+                ' A zero here skips the derivative, so it contributes 0 to Gap.
+                If Baselines(PosX) <> 0 Then
+                    ComputeSeriesResult()
+                    CenterValue = Extent
+                    Delta = Means(PosX)
+                    If CenterValue <> -1.7E+308 Then
+                        ' Forward-difference step scaled to the size of the value, e.g. Threshold
+                        ' 0.001 and Delta 2 give Bias 0.001 * 2.001 = 0.002001. Adding Threshold
+                        ' inside keeps the step non-zero when Delta is 0.
+                        Bias = Threshold * (Math.Abs(Delta) + Threshold)
+                        Means(PosX) = Means(PosX) + Bias
+                        ComputeSeriesResult()
+                        If Extent <> -1.7E+308 Then
+                            ' Derivative of the result with respect to this value. It stays 0 when
+                            ' either evaluation returns the missing sentinel.
+                            Residuals(PosX) = (Extent - CenterValue) / Bias
+                        End If
+                    End If
+                    ' Restore the original value so the next derivative is taken around the
+                    ' unperturbed point.
+                    Means(PosX) = Delta
+                End If
+            Next PosX
+
+            ' Gap = 1 + r'Gr over the derivative vector r and matrix Grid. Left is then Top scaled
+            ' by its square root, e.g. Gap 1.44 gives Left = 1.2 * Top.
+            Gap = 1
+            For Repeat = 1 To GroupCount
+                For PosX = 1 To GroupCount
+                    Gap = Gap + _
+                        Residuals(PosX) * _
+                        Residuals(Repeat) * _
+                        Grid(Repeat, PosX)
+                Next PosX
+            Next Repeat
+
+            Left = Top * Math.Sqrt(Gap)
+        Else
+            ComputeSeriesResult()
+            If Extent <> -1.7E+308 Then
+                CenterValue = Extent
+                ' With no independent variables there are no derivatives, so the scale factor is
+                ' 1.
+                Left = Top
+            Else
+                ' A missing result gives a zero standard error instead of a sentinel.
+                Left = 0
+            End If
+        End If
+    End Sub
+
+#End Region
+
+    Private Sub LoadVariables()
+        If HeaderText <= StringTable2.GetText(50052) Then
+            Exit Sub
+        End If
+        ParseInput()
+        AppHelpers.Tick()
+        ' Each parsing stage reports failure only through Message, so it is checked after every
+        ' stage.
+        If Message <> "" Then
+            Exit Sub
+        End If
+        ConvertToPostfix()
+        AppHelpers.Tick()
+        If Message <> "" Then
+            Exit Sub
+        End If
+
+        ReDim Captions(Dpi)
+        ReDim Labels2(Dpi)
+        ReDim Indexes(Dpi)
+        FontSize = 0
+        For ErrorCount = 1 To Dpi
+            Labels2(ErrorCount) = Codes(ErrorCount)
+            Captions(ErrorCount) = Codes(ErrorCount)
+            ' Indexes collects the positions of codes containing this text, and FontSize counts
+            ' them.
+            If InStr(Captions(ErrorCount), StringTable2.GetText(512915)) > 0 Then
+                FontSize = FontSize + 1
+                Indexes(FontSize) = ErrorCount
+            End If
+        Next ErrorCount
+
+        If ColumnIndex2 < 1 Then
+            Message = ReportSettings.Messages(584)
+            Exit Sub
+        End If
+
+        ' One slot past the model variables holds input variable 1, so ArgIndex = Mode3 + 1.
+        ArgIndex = Mode3 + 1
+        RowIndexes = New Integer(ArgIndex) {}
+        ArgumentArray = New ValueModule.ValueType(ArgIndex) {}
+        RowIndexes(ArgIndex) = ColumnIndex2
+        ArgumentArray(ArgIndex).VarNo = ColumnIndex2
+        HeaderRows = ExportHelpers.GetRowCount()
+        ' Spacing becomes the largest last filled row over the input variable and every model
+        ' variable.
+        Spacing = ExportHelpers.FindLastFilledRow(ColumnIndex2, HeaderRows)
+        For ColumnIndex = 1 To Mode3
+            ArgumentArray(ColumnIndex).VarNo = Lengths(ColumnIndex)
+            RowIndexes(ColumnIndex) = Lengths(ColumnIndex)
+            Padding = ExportHelpers.FindLastFilledRow(RowIndexes(ColumnIndex), HeaderRows)
+            If Padding > Spacing Then
+                Spacing = Padding
+            End If
+        Next ColumnIndex
+
+        Ordinals = New Integer(Mode3) {}
+        Border = 0
+        ' Builds the distinct entries of Lengths in first-seen order. Border ends as their count,
+        ' and duplicates are dropped.
+        For ColumnIndex = 1 To Mode3
+            Alignment = Lengths(ColumnIndex)
+            Lines = 0
+            For CharCode = 1 To Border
+                If Ordinals(CharCode) = Alignment Then
+                    Lines = 1
+                    Exit For
+                End If
+            Next CharCode
+            If Lines = 0 Then
+                Border = Border + 1
+                Ordinals(Border) = Alignment  ' Num of Uniqe X's
+            End If
+        Next ColumnIndex
+
+        LastIndex = Spacing
+        ' At least two data rows are required. With fewer, the value arrays are not allocated and
+        ' Message is set.
+        If LastIndex >= 2 Then
+            ReDim RawValues(LastIndex)
+            ReDim MarkerArray(LastIndex)
+        Else
+            Message = ReportSettings.Messages(585)
+        End If
+    End Sub
+End Class
+End Namespace

@@ -1,0 +1,187 @@
+Option Strict Off
+Option Explicit On
+Namespace Charting
+Partial Friend NotInheritable Class ActiveSetSolver
+	
+	Private Sub ParseInput()
+		
+		Dim tokenChars As String
+		
+		Message = ""
+		Mode3 = 0
+		
+		If Left(HeaderText, 1) = StringTable2.GetText(171998) Then
+			HeaderText = StringTable2.GetText(5584) & HeaderText
+		End If
+		
+		If InStr(HeaderText, StringTable2.GetText(826256)) > 0 Then
+			Message = ReportSettings.Messages(591)
+			Exit Sub
+		End If
+		
+		HeaderText = FormatHelpers.ReplaceAllOccurrences(0, HeaderText, StringTable2.GetText(524517), StringTable2.GetText(524522))
+		' The next line also rewrites this step's output, so both forms end up as the same text.
+		' The Format copy below maps it back.
+		HeaderText = FormatHelpers.ReplaceAllOccurrences(0, HeaderText, StringTable2.GetText(171998), StringTable2.GetText(524534))
+		HeaderText = FormatHelpers.ReplaceAllOccurrences(0, HeaderText, StringTable2.GetText(524534), StringTable2.GetText(524539))
+		
+		'** Opening and closing counts must match
+		FormatHelpers.CountOccurrences(HeaderText, StringTable2.GetText(37187), ColumnIndex)
+		' ColumnIndex and CharCode only hold counts here and are reused afterwards.
+		FormatHelpers.CountOccurrences(HeaderText, StringTable2.GetText(36886), CharCode)
+		If ColumnIndex <> CharCode Then
+			Message = ReportSettings.Messages(586)
+			Exit Sub
+		End If
+		
+		If InStr(HeaderText, StringTable2.GetText(512915)) > 0 Then
+			Message = ReportSettings.Messages(586)
+			Exit Sub
+		End If
+		
+		For ColumnIndex = 1 To ItemCount
+			Suffix = Descriptions(ColumnIndex) & StringTable2.GetText(37187)
+			If InStr(HeaderText, Suffix) > 0 Then
+				Prefix = StringTable2.GetText(521985) & Suffix
+				HeaderText = FormatHelpers.ReplaceAllOccurrences(0, HeaderText, Suffix, Prefix)
+			End If
+		Next ColumnIndex
+		
+		HeaderText = FormatHelpers.ReplaceAllOccurrences(0, HeaderText, StringTable2.GetText(522965), StringTable2.GetText(521985))
+		
+		InputLength = Len(HeaderText)
+		' The loop stops three characters short of the end, so the three characters read after a
+		' marker always lie inside the string.
+		For Depth = 1 To InputLength - 3
+			If Mid(HeaderText, Depth, 1) = StringTable2.GetText(521985) Then
+				For ColumnIndex = 1 To 3
+					CurrentChar = Mid(HeaderText, Depth + ColumnIndex, 1)
+					CharCode = Asc(CurrentChar)
+					' Adding 32 turns an upper-case ASCII letter into its lower-case form (for
+					' example 65 'A' becomes 97 'a'), so these letters pass the upper-case letter
+					' check below.
+					Mid(HeaderText, Depth + ColumnIndex, 1) = Chr(CharCode + 32)
+				Next ColumnIndex
+			End If
+		Next Depth
+		
+		'** Find the longest column label
+		LongestItem = 0
+		For ColumnIndex = 1 To ReportSettings.SortColumnIndex
+			ItemLength = Len(ReportSettings.ColumnLabels(ColumnIndex))
+			If ItemLength > LongestItem Then
+				LongestItem = ItemLength
+			End If
+		Next ColumnIndex
+		
+		If MinWidth > LongestItem Then
+			MaxLength = MinWidth
+		Else
+			MaxLength = LongestItem
+		End If
+		
+		'** Replace the longest names first
+		For CurrentLength = MaxLength To 1 Step -1
+			If CurrentLength <= LongestItem Then
+				For ColumnIndex = 1 To ReportSettings.SortColumnIndex
+					LineBuffer = UCase(ReportSettings.ColumnLabels(ColumnIndex))
+					If Len(LineBuffer) = CurrentLength Then
+						If InStr(HeaderText, LineBuffer) > 0 Then
+							CellLabel = StringTable2.GetText(498776) & Trim(CStr(ColumnIndex))
+							HeaderText = FormatHelpers.ReplaceAllOccurrences(0, HeaderText, LineBuffer, CellLabel)
+						End If
+					End If
+				Next ColumnIndex
+			End If
+			
+			' Items are checked at every length up to MaxLength, and column labels only up to
+			' LongestItem.
+			For ColumnIndex = 1 To GroupCount
+				If Len(Items(ColumnIndex)) = CurrentLength Then
+					If InStr(HeaderText, Items(ColumnIndex)) > 0 Then
+						CellLabel = StringTable2.GetText(512915) & Trim(CStr(ColumnIndex))
+						HeaderText = FormatHelpers.ReplaceAllOccurrences(0, HeaderText, Items(ColumnIndex), CellLabel)
+					Else
+						' An item of the current length that is not in the text stops parsing with
+						' its index and name.
+						Message = StringTable2.GetText(724394) & CStr(ColumnIndex) & StringTable2.GetText(1067504) & Items(ColumnIndex) & StringTable2.GetText(1067513)
+						Exit Sub
+					End If
+				End If
+			Next ColumnIndex
+		Next CurrentLength
+		
+		HeaderText = FormatHelpers.ReplaceAllOccurrences(0, HeaderText, StringTable2.GetText(522996), StringTable2.GetText(523011))
+		
+		'** No letters may remain except E
+		For ColumnIndex = 65 To 90
+			If ColumnIndex <> 69 Then
+				If InStr(HeaderText, Chr(ColumnIndex)) > 0 Then
+					Message = StringTable2.GetText(1067588) & Chr(ColumnIndex) & StringTable2.GetText(1067625) & Suffix2
+					Exit Sub
+				End If
+			End If
+		Next ColumnIndex
+		
+		' This restores the characters lowered above, now that the letter check is done.
+		HeaderText = UCase(HeaderText)
+		
+		' Format is a display copy with the substitutions reversed. HeaderText keeps the internal
+		' references.
+		Format = FormatHelpers.ReplaceAllOccurrences(0, HeaderText, StringTable2.GetText(524539), StringTable2.GetText(171998))
+		Format = FormatHelpers.ReplaceAllOccurrences(0, Format, StringTable2.GetText(524522), StringTable2.GetText(524517))
+		FormatHelpers.RemoveAll(Format, StringTable2.GetText(521985))
+		
+		'** Tokenize
+		InputLength = Len(HeaderText)
+		ErrorCount = 0
+		Depth = 1
+		tokenChars = ReportSettings.Separator & StringTable2.GetText(958239)
+		' Depth is not advanced in this loop, so each reader must move it on.
+		Do While Depth <= InputLength And Message = ""
+			CurrentChar = Mid(HeaderText, Depth, 1)
+			If CurrentChar = StringTable2.GetText(521985) Then
+				ReadFunctionName()
+				If Len(Message) > 0 Then
+					Exit Sub
+				End If
+			ElseIf CurrentChar = StringTable2.GetText(498776) Then
+				ReadLiteral()
+				If Len(Message) > 0 Then
+					Exit Sub
+				End If
+			ElseIf InStr(tokenChars, CurrentChar) > 0 Then
+				ReadQuotedToken()
+				If Len(Message) > 0 Then
+					Exit Sub
+				End If
+			ElseIf InStr(StringTable2.GetText(522970), CurrentChar) > 0 Then
+				ReadLogicalOperator()
+				If Len(Message) > 0 Then
+					Exit Sub
+				End If
+			Else
+				Message = StringTable2.GetText(724524) & CurrentChar
+				Exit Sub
+			End If
+		Loop
+		
+		' This is reached only when every token was read without a message.
+		[Option] = ErrorCount
+		
+	End Sub
+	
+	Private Sub ClassifyPrefix()
+		Dim prefixChars As String = ReportSettings.Separator & StringTable2.GetText(958266)
+		CurrentPrefix = Left(CurrentToken, 1)
+		If CurrentPrefix = StringTable2.GetText(498776) Then
+			Caption = StringTable2.GetText(413405)
+		ElseIf InStr(prefixChars, CurrentPrefix) > 0 Then
+			Caption = StringTable2.GetText(513502)
+		Else
+			Caption = StringTable2.GetText(498253)
+		End If
+		
+	End Sub
+End Class
+End Namespace

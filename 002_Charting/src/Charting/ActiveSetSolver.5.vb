@@ -1,0 +1,309 @@
+Namespace Charting
+Partial Friend NotInheritable Class ActiveSetSolver
+
+    Private Sub Solve()
+        'create space and assign constants
+        ThirdCode = 10
+
+        ' Size of a packed symmetric matrix; GroupCount 3 gives 6. Arrays are used from index 1.
+        SecondCode = CInt(GroupCount * (GroupCount + 1) / 2)
+
+        Errors = New Double(SecondCode) {}
+        Forecasts = New Double(SecondCode) {}
+
+        Targets = New Double(GroupCount) {}
+        Residuals = New Double(GroupCount) {}
+        Multipliers = New Double(GroupCount) {}
+
+        ComputeSummary()
+
+        If FirstCode < GroupCount Then
+            Message = ReportSettings.Messages(588)
+            Return
+        End If
+
+NextIteration:
+
+        Gain = Decay * Gain / Damping
+
+        AppHelpers.Tick()
+
+        ' Keep the last objective so the trial point can be compared with it.
+        RangeStart = RangeEnd
+
+        WriteResultTable()
+
+        Residuals = New Double(GroupCount) {}
+
+        Errors = New Double(SecondCode) {}
+
+        ParseLabels()
+
+        IsCollecting = 0
+
+        For CurrentIndex = 1 To LastIndex
+            ' Report progress every 1000 rows.
+            If CurrentIndex Mod 1000 = 0 Then
+                AppHelpers.Tick()
+                RichTextHelper.AppendNote(Panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentIndex))
+            End If
+            ProcessRow()
+        Next
+
+        Threshold = ThirdCode * Math.Sqrt(Radius)
+        For CurrentIndex = 1 To LastIndex
+            If CurrentIndex Mod 1000 = 0 Then
+                AppHelpers.Tick()
+                RichTextHelper.AppendNote(Panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentIndex))
+            End If
+            Intercept = RawValues(CurrentIndex)
+
+            For Phase = 1 To GroupCount
+                If Baselines(Phase) <> 0.0 Then
+                    Slope = Means(Phase)
+
+                    ' The step grows with the parameter's size: Threshold 0.001 and Slope 2 give
+                    ' 0.001*2.001=0.002001.
+                    Bias = Threshold * (Math.Abs(Slope) + Threshold)
+
+                    Means(Phase) = Means(Phase) + Bias
+
+                    ParseLabels()
+                    ProcessRow()
+
+                    If RawValues(CurrentIndex) <> -1.7E+308 And Math.Abs(Intercept) <> Ratio Then
+                        ' Forward-difference slope of this row with respect to the parameter; rows
+                        ' marked -1.7E+308 or with magnitude Ratio keep the earlier value.
+                        Multipliers(Phase) = (Intercept - CurrentResidual) / Bias
+                    End If
+                    ' Restore the parameter before the next one is perturbed.
+                    Means(Phase) = Slope
+                End If
+            Next
+
+            ' ProcessRow overwrote this row's value, so put back the unperturbed one.
+            CurrentResidual = Intercept
+            RawValues(CurrentIndex) = Intercept
+
+            If Math.Abs(RawValues(CurrentIndex)) <> Ratio Then
+                For CharCode = 1 To GroupCount
+                    Residuals(CharCode) = Residuals(CharCode) - Multipliers(CharCode) * CurrentResidual
+                    ' Row CharCode of the packed lower triangle starts after
+                    ' CharCode(CharCode-1)/2 entries; for CharCode 3 it fills entries 4 to 6.
+                    SampleCount = CInt(CharCode * (CharCode - 1) / 2)
+
+                    For Version = 1 To CharCode
+                        Errors(SampleCount + Version) = Errors(SampleCount + Version) + Multipliers(CharCode) * Multipliers(Version)
+                    Next
+                Next
+            End If
+        Next
+
+        AppHelpers.Tick()
+
+        ColorIndex += 1
+
+        RichTextHelper.AppendNote(Panel.RichTextBox_Notes, ReportSettings.Messages(589) & StringTable2.GetText(50052) & CStr(ColorIndex))
+
+        AppHelpers.Tick()
+
+        'set up the variables
+        For CharCode = 1 To SecondCode
+            ' Keep an undamped copy so a failed trial can rebuild with a larger Gain without
+            ' repeating the row passes.
+            Forecasts(CharCode) = Errors(CharCode)
+        Next
+
+        For CharCode = 1 To GroupCount
+            Weights(CharCode) = Means(CharCode)
+        Next
+
+        For CharCode = 1 To GroupCount
+            ' A negative Baselines marks a parameter held at a bound (-2 upper, -1 lower). With
+            ' the +1.5 offset, -2 releases it when Residuals is negative and -1 when it is
+            ' positive; otherwise its Residuals entry is zeroed so it stays put.
+            If Baselines(CharCode) < 0.0 Then
+                If (Baselines(CharCode) + 1.5) * Residuals(CharCode) > 0.0 Then
+                    Baselines(CharCode) = 1.0
+                    If Mode2 = 1 Then
+                        If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
+                            WriteSummaryTable()
+                        End If
+
+                        ReportPrinter.WriteCell(StringTable2.GetText(824153) & Items(CharCode), 0, HeData)
+                    End If
+                Else
+                    Residuals(CharCode) = 0.0
+                End If
+            End If
+        Next
+
+RebuildMatrix:
+        AppHelpers.Tick()
+
+        For CharCode = 1 To GroupCount
+            ' Diagonal position in the packed layout; CharCode 3 gives 6.
+            SampleCount = CInt(CharCode * (CharCode + 1) / 2)
+            ' Damp only the diagonal: for example Forecasts 4, Gain 0.5, Smoothing 1 gives
+            ' 4*1.5+0.5=6.5.
+            Errors(SampleCount) = Forecasts(SampleCount) * (1 + Gain) + Smoothing * Gain
+            Targets(CharCode) = -Residuals(CharCode)
+
+            If CharCode > 1 Then
+                Rows = CharCode - 1
+                For ColumnIndex = 1 To Rows
+                    ' Off-diagonal terms are copied undamped, so each retry starts from the same
+                    ' Forecasts.
+                    Errors(SampleCount - ColumnIndex) = Forecasts(SampleCount - ColumnIndex)
+                Next
+            End If
+        Next
+
+        Columns = 0
+        CurveFitMath.CholeskyDecompose(GroupCount, Columns, Height, Baselines, Errors)
+
+        AppHelpers.Tick()
+
+        ' A failed decomposition falls through to a larger Gain and another try.
+        If Columns <> 0 Then
+            If Mode2 = 1 Then
+                If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
+                    WriteSummaryTable()
+                End If
+                ReportPrinter.WriteCell(Labels(48), 0, HeData)
+            End If
+        Else
+            CurveFitMath.CholeskySolve(GroupCount, SecondCode, Height, Baselines, Errors, Targets)
+            AppHelpers.Tick()
+
+            Width = 0.0
+            For CharCode = 1 To GroupCount
+                ' Only free parameters (Baselines = 1) take a step.
+                If Baselines(CharCode) <> 1 Then
+                    Targets(CharCode) = 0.0
+                End If
+                Width += Residuals(CharCode) * Targets(CharCode) 'projection onto gradient vector
+            Next
+
+            ' A positive projection skips the step and goes on to raise Gain.
+            If Width <= 0.0 Then
+                Ordinate = 1.0
+                YPosition = Ordinate
+
+                ' Shrink the step fraction YPosition to the nearest bound any moving parameter
+                ' would reach, so Means never leaves its limits.
+                For CharCode = 1 To GroupCount
+                    If Targets(CharCode) < 0.0 Then
+                        XPosition = (Samples(CharCode) - Weights(CharCode)) / Targets(CharCode) 'dist from UB
+                    ElseIf Targets(CharCode) > 0.0 Then
+                        XPosition = (Offsets(CharCode) - Weights(CharCode)) / Targets(CharCode) 'dist from LB
+                    End If
+                    If YPosition >= XPosition Then 'We WANT >= to safely force elimination
+                        YPosition = XPosition
+                    End If
+                Next
+
+                If YPosition < Ordinate Then
+                    If Mode2 = 1 Then
+                        If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
+                            WriteSummaryTable()
+                        End If
+
+                        ReportPrinter.WriteCell(StringTable2.GetText(824190) & CStr(CSng(YPosition)) & StringTable2.GetText(824231), 0, HeData)
+                    End If
+                End If
+
+                SectionIndex = 0
+                For CharCode = 1 To GroupCount
+                    If Baselines(CharCode) <> 0.0 Then
+                        Means(CharCode) = Weights(CharCode) + YPosition * Targets(CharCode)
+                        ' Comparing in single precision after adding ThirdCode treats a move too
+                        ' small to show at that size as no move; such a parameter is reset to its
+                        ' base value and counted.
+                        If CSng(Means(CharCode)) + ThirdCode = CSng(Weights(CharCode)) + ThirdCode Then
+                            Means(CharCode) = Weights(CharCode)
+                            SectionIndex += 1
+                        End If
+                    End If
+                Next
+
+                ' Enough parameters stopped moving, so the fit has converged.
+                If SectionIndex = GroupCount - Mode Then
+                    If Mode2 = 1 Then
+                        If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount - 1 Then
+                            WriteSummaryTable()
+                        End If
+
+                        ReportPrinter.WriteCell(Labels(22), 0, HeData)
+                        ReportPrinter.Commit(HeData)
+                    End If
+                    ColorIndex -= 1
+                    Return
+                End If
+
+                ' Stop once the iteration count passes Marker.
+                If ColorIndex > Marker Then
+                    ColorIndex -= 1
+                    If Mode2 <> 1 Then
+                        Return
+                    End If
+                    If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount - 1 Then
+                        WriteSummaryTable()
+                    End If
+                    ReportPrinter.WriteCell(Labels(23), 0, HeData)
+                    ReportPrinter.Commit(HeData)
+                    Return
+                End If
+
+                ComputeSummary()
+
+                If Columns <> 0 Then
+                    Message = ReportSettings.Messages(590)
+                    Return
+                End If
+
+                ' The objective improved: pin parameters now within Radius of a limit and start a
+                ' new outer iteration.
+                If RangeEnd < RangeStart Then
+                    For CharCode = 1 To GroupCount
+                        If Baselines(CharCode) > 0.0 Then
+                            If Means(CharCode) - Samples(CharCode) <= Radius * (Math.Abs(Samples(CharCode)) + Radius) Then
+                                If Mode2 = 1 Then
+                                    If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
+                                        WriteSummaryTable()
+                                    End If
+
+                                    ReportPrinter.WriteCell(Labels(24) & StringTable2.GetText(50052) & Items(CharCode), 0, HeData)
+                                End If
+                                Baselines(CharCode) = -2.0
+                            End If
+                            If Offsets(CharCode) - Means(CharCode) <= Radius * (Math.Abs(Offsets(CharCode)) + Radius) Then
+                                If Mode2 = 1 Then
+                                    If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
+                                        WriteSummaryTable()
+                                    End If
+
+                                    ReportPrinter.WriteCell(Labels(25) & StringTable2.GetText(50052) & Items(CharCode), 0, HeData)
+                                End If
+                                Baselines(CharCode) = -1.0
+                            End If
+                        End If
+                    Next
+
+                    GoTo NextIteration
+                End If
+            End If
+        End If
+
+        Gain *= Damping
+
+        ' A Gain of zero could never grow by multiplying, so restart it at Radius.
+        If Gain <= 0.0 Then
+            Gain = Radius
+        End If
+
+        GoTo RebuildMatrix
+    End Sub
+
+End Class
+End Namespace

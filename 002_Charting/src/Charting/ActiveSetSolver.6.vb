@@ -1,0 +1,322 @@
+Namespace Charting
+Partial Friend NotInheritable Class ActiveSetSolver
+
+    Private Sub ComputeSeriesResult()
+		Dim transformCodes As String
+
+		' With ModeFlag = 1 no formula is evaluated and the predicted value is marked missing with
+		' -1.7E+308.
+		If ModeFlag = 1 Then
+			Extent = -1.7E+308
+			Exit Sub
+		End If
+
+		For ErrorCount = 1 To FontSize
+			LengthValue = Len(Captions(Indexes(ErrorCount)))
+			' The first character of the caption is dropped and the leading number of the rest
+			' picks the Means entry, so every caption needs at least one character before that
+			' number.
+			LengthValue = CInt(MathHelper.ParseLeadingNumber(Right(Captions(Indexes(ErrorCount)), LengthValue - 1)))
+			Labels2(Indexes(ErrorCount)) = Trim(Means(LengthValue))
+		Next ErrorCount
+
+		For ErrorCount = 1 To Dpi
+			Codes(ErrorCount) = Labels2(ErrorCount)
+		Next ErrorCount
+
+		Category = 1
+		Level = 1
+		LineCount = 0
+		ErrorCount = 1
+		transformCodes = Tolerances.Separator & ResourceStrings.GetString(524767)
+		' Codes is read as a stack program: simple variables and transformation codes push onto
+		' ResultSeries at Level, and the remaining codes go to Evaluate, so the final value sits
+		' at Level - 1.
+		Do While ErrorCount <= Dpi
+			CurrentToken = Codes(ErrorCount)
+			CurrentPrefix = Strings.Left(CurrentToken, 1)
+			If CurrentPrefix = ResourceStrings.GetString(498776) Then
+				'This is a simple variable.
+				Caption = ResourceStrings.GetString(413405)
+				LineCount = LineCount + 1
+				' Simple variables take Buffer values strictly in order, so their order in Codes
+				' must match the order of Lengths.
+				ResultSeries(Level) = Buffer(LineCount)
+				Level = Level + 1
+			Else
+				'Is it a transformation variable?
+				If InStr(transformCodes, CurrentPrefix) > 0 Then
+					'It is a transformation variable. Set it to the
+					'transformation variable code.
+					Caption = ResourceStrings.GetString(513502)
+					ResultSeries(Level) = MathHelper.ParseLeadingNumber(CurrentToken)
+					Level = Level + 1
+				Else
+					'Otherwise, check for group variables.
+					Caption = ResourceStrings.GetString(498253)
+					'Can it be found in the grouping variables?
+					EndIndex = InStr(Extension, Strings.Left(Codes(ErrorCount), 1))
+					Evaluate()
+				End If
+			End If
+			ErrorCount = ErrorCount + 1
+		Loop
+
+		Extent = ResultSeries(Level - 1)
+
+
+	End Sub
+
+	Private Sub ProcessRow()
+		Dim transformCodes As String
+
+
+		'This routine is needed because the duplicates may be excluded from the
+		'calculations.
+
+		If ConditionChecker.TryAdvance(CurrentIndex) Then
+			RowState = 0
+			ExportHelpers.ApplyRowValues(CurrentIndex, ArgIndex, ArgumentArray, Cells, Anchor)
+			' Y is stored before the checks and is overwritten with the missing marker on any row
+			' that is rejected.
+			Minimums(CurrentIndex) = CDbl(Cells(ColumnIndex2))
+			If Anchor > 0 Then
+				If ArgumentArray(ArgIndex).IsMissing Then
+					' With Anchor = 1 the row is flagged 2 but does not exit, so the prediction
+					' and residual computed below replace these markers. Minimums stays missing.
+					If Anchor = 1 Then
+						RowState = 2
+						PreviousValue = -1.7E+308
+						Extent = -1.7E+308
+						CurrentResidual = -1.7E+308
+						RawValues(CurrentIndex) = -1.7E+308
+						Minimums(CurrentIndex) = -1.7E+308
+					Else
+						RowState = 1
+						Extent = -1.7E+308
+						PreviousValue = -1.7E+308
+						CurrentResidual = -1.7E+308
+						RawValues(CurrentIndex) = -1.7E+308
+						Minimums(CurrentIndex) = -1.7E+308
+						If IsCollecting <> 1 Then Exit Sub
+						MarkerArray(CurrentIndex) = -1.7E+308
+						Exit Sub
+					End If
+				Else
+					' When Anchor > 0, a row whose argument is present is excluded.
+					If IsCollecting = 1 Then
+						MarkerArray(CurrentIndex) = -1.7E+308
+					End If
+					RowState = 1
+					PreviousValue = -1.7E+308
+					Extent = -1.7E+308
+					CurrentResidual = -1.7E+308
+					RawValues(CurrentIndex) = -1.7E+308
+					Minimums(CurrentIndex) = -1.7E+308
+					Exit Sub
+				End If
+			End If
+
+		Else
+
+			'Excluded duplicate record.
+			RowState = 1
+			Extent = -1.7E+308
+			PreviousValue = -1.7E+308
+			CurrentResidual = -1.7E+308
+			RawValues(CurrentIndex) = -1.7E+308
+			Minimums(CurrentIndex) = -1.7E+308
+			Exit Sub
+
+		End If
+
+		'Simple variables are read directly from the row. Other variables are formulas.
+
+		For ErrorCount = 1 To Mode3
+			' Buffer must be filled before the formula loop, which consumes it through LineCount.
+			Buffer(ErrorCount) = CDbl(Cells(Lengths(ErrorCount)))
+		Next ErrorCount
+
+		' Codes is reloaded every row so each row starts from the same formula.
+		For ErrorCount = 1 To Dpi
+			Codes(ErrorCount) = Labels2(ErrorCount)
+		Next ErrorCount
+
+		Category = 1
+		Level = 1
+		LineCount = 0
+		ErrorCount = 1
+		transformCodes = Tolerances.Separator & ResourceStrings.GetString(524767)
+		Do While ErrorCount <= Dpi
+			CurrentToken = Codes(ErrorCount)
+			CurrentPrefix = Strings.Left(CurrentToken, 1)
+			If CurrentPrefix = ResourceStrings.GetString(498776) Then
+				'This is a simple variable.
+				Caption = ResourceStrings.GetString(413405)
+				LineCount = LineCount + 1
+				ResultSeries(Level) = Buffer(LineCount)
+				Level = Level + 1
+			Else
+				'Is it a transformation variable?
+				If InStr(transformCodes, CurrentPrefix) > 0 Then
+					'It is a transformation variable. Set it to the
+					'transformation variable code.
+					Caption = ResourceStrings.GetString(513502)
+					ResultSeries(Level) = MathHelper.ParseLeadingNumber(CurrentToken)
+					Level = Level + 1
+				Else
+					'Otherwise, check for group variables.
+					Caption = ResourceStrings.GetString(498253)
+					'Can it be found in the grouping variables?
+					EndIndex = InStr(Extension, Strings.Left(Codes(ErrorCount), 1))
+					Evaluate()
+				End If
+			End If
+			ErrorCount = ErrorCount + 1
+		Loop
+
+		Extent = ResultSeries(Level - 1)
+
+		'Calculate the residual.
+		If Cells(ColumnIndex2) <> -1.7E+308 Then
+			' For example, Y = 10 and a prediction of 7.5 give a residual of 2.5.
+			CurrentResidual = CDbl(Cells(ColumnIndex2) - Extent)
+			PreviousValue = Extent
+			RawValues(CurrentIndex) = CurrentResidual
+		Else
+			'Missing Y
+			CurrentResidual = -1.7E+308
+			PreviousValue = -1.7E+308
+			RawValues(CurrentIndex) = -1.7E+308
+		End If
+
+		' The prediction is recorded even when Y is missing.
+		If IsCollecting = 1 Then
+			MarkerArray(CurrentIndex) = Extent
+		End If
+
+	End Sub
+
+	Private Sub ApplyBands()
+
+		'This subroutine calculates the forecast, lower and upper
+		'columns.
+
+		GroupIndex = 0
+		If Channel > 0 Then
+			GroupIndex = 1
+			For CurrentIndex = 1 To LastIndex
+
+				' On multiples of 1000, Tick runs twice, here and in the 500 check.
+				If CurrentIndex Mod 1000 = 0 Then
+					AppHelpers.Tick()
+					NotesWriter.AppendNote(Panel.RichTextBox_Notes, ResourceStrings.GetString(268331) & CurrentIndex)
+				End If
+
+				If CurrentIndex Mod 500 = 0 Then
+					AppHelpers.Tick()
+				End If
+
+				' ComputeCorrelation runs only when a band column is written, so Perimeter and
+				' Area are stale otherwise.
+				If Stride > 0 Or LowerWindowCount > 0 Then
+					'We need the forecast, lower and upper values to calculate.
+					ComputeCorrelation()
+					If CenterValue <> -1.7E+308 Then
+						' For example, a center of 10, BottomMargin 2 and Left 1.5 give an upper
+						' band of 13 and a lower band of 7.
+						Perimeter = CenterValue + BottomMargin * Left
+						Area = CenterValue - BottomMargin * Left
+					Else
+						Perimeter = -1.7E+308
+						Area = -1.7E+308
+					End If
+				End If
+
+				If Stride > 0 Then
+					ExportHelpers.ApplyBandOffset(Perimeter, CurrentIndex, Stride)
+				End If
+
+				If LowerWindowCount > 0 Then
+					ExportHelpers.ApplyBandOffset(Area, CurrentIndex, LowerWindowCount)
+				End If
+
+				If BandCount > 0 Then
+					ExportHelpers.ApplyBandOffset(RawValues(CurrentIndex), CurrentIndex, BandCount)
+				End If
+
+				If Cycle > 0 Then
+					ExportHelpers.ApplyBandOffset(MarkerArray(CurrentIndex), CurrentIndex, Cycle)
+				End If
+
+			Next CurrentIndex
+
+		End If
+
+	End Sub
+
+	Private Sub ParseLabels()
+
+		For ErrorCount = 1 To FontSize
+			LengthValue = Len(Captions(Indexes(ErrorCount)))
+			LengthValue = CInt(MathHelper.ParseLeadingNumber(Right(Captions(Indexes(ErrorCount)), LengthValue - 1)))
+			Labels2(Indexes(ErrorCount)) = Trim(Means(LengthValue))
+
+		Next ErrorCount
+
+	End Sub
+
+	Private Sub ComputeSummary()
+
+
+		RangeEnd = 0.0
+		Columns = 0
+		ParseLabels()
+
+		FirstCode = 0
+		SumOfSquares = 0.0#
+		RightMargin = 0.0#
+		' This setting makes ProcessRow fill MarkerArray during this pass. It is cleared
+		' afterwards.
+		IsCollecting = 1
+
+		For CurrentIndex = 1 To LastIndex
+
+			If CurrentIndex Mod 1000 = 0 Then
+				AppHelpers.Tick()
+				NotesWriter.AppendNote(Panel.RichTextBox_Notes, ResourceStrings.GetString(268331) & CurrentIndex)
+			End If
+
+			ProcessRow()
+
+			'If everything is OK, add the residual and the Y value to the sums.
+			If RowState = 0 And Math.Abs(CurrentResidual) <> Ratio Then
+
+				FirstCode = FirstCode + 1
+
+				RangeEnd = RangeEnd + CurrentResidual * CurrentResidual
+
+				RightMargin = CDbl(RightMargin + Cells(ColumnIndex2))
+
+
+				SumOfSquares = CDbl(SumOfSquares + Cells(ColumnIndex2) * Cells(ColumnIndex2))
+
+			End If
+		Next CurrentIndex
+		AppHelpers.Tick()
+
+		IsCollecting = 0
+		' This is the corrected sum of squares, Σy² − (Σy)²/n. For y = 1, 2, 3 it gives 14 − 36/3
+		' = 2. With no valid rows, BaseCount keeps its previous value and no division by zero
+		' happens.
+		If FirstCode > 0 Then
+			'Corrected sum of squares.
+			BaseCount = SumOfSquares - RightMargin * RightMargin / FirstCode
+
+
+		End If
+
+	End Sub
+
+End Class
+End Namespace

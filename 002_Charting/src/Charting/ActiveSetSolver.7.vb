@@ -1,0 +1,238 @@
+Namespace Charting
+Partial Friend NotInheritable Class ActiveSetSolver
+
+#Region " Sub - Build System Matrix "
+    ''' <summary>
+    ''' Forecasts holds the upper triangle packed column by column. For GroupCount = 3 that is
+    ''' (1,1),(1,2),(2,2),(1,3),(2,3),(3,3), so at least 6 entries are needed.
+    ''' </summary>
+    Private Sub BuildSystemMatrix()
+
+        ReDim Grid(GroupCount, GroupCount)
+
+        PageNumber = 0
+        For CharCode = 1 To GroupCount
+            For ColumnIndex = 1 To CharCode
+                PageNumber = PageNumber + 1
+                Grid(ColumnIndex, CharCode) = Forecasts(PageNumber)
+                Grid(CharCode, ColumnIndex) = Forecasts(PageNumber)
+            Next ColumnIndex
+        Next CharCode
+
+        ' The parentheses pass Ceiling by value, so the call cannot change the field.
+        Call MatrixPrinter.InvertGaussJordan(Grid, GroupCount, Scale, (Ceiling))
+
+        ' Only the first SecondCode packed entries are copied, so Forecasts itself is never handed
+        ' to the Cholesky routines.
+        For CharCode = 1 To SecondCode
+            Errors(CharCode) = Forecasts(CharCode)
+        Next CharCode
+        ' With too few rows for the parameters, Offset = -1 and every multiplier is set to -9999
+        ' to mark it as not estimated.
+        If LastIndex <= GroupCount - Mode Then
+            '  Singular.  No estimation
+            Offset = -1
+            For CharCode = 1 To GroupCount
+                Multipliers(CharCode) = -9999
+            Next CharCode
+        Else
+            ' This is a residual variance. For FirstCode = 20, GroupCount = 3 and Mode = 1 the
+            ' divisor is 18. A zero or negative divisor gives 0 instead of a division error.
+            If FirstCode - GroupCount + Mode > 0 Then
+                Offset = RangeStart / (FirstCode - GroupCount + Mode)
+            Else
+                Offset = 0
+            End If
+            ' This must be reset before the call; a nonzero value afterwards takes the all-zero
+            ' branch below.
+            Columns = 0
+            Call CurveFitMath.CholeskyDecompose(GroupCount, _
+                                                Columns, _
+                                                Height, _
+                                                Baselines, _
+                                                Errors)
+            ' ReDim leaves Matrix all zeros, which is what the failed-decomposition branch
+            ' reports.
+            ReDim Matrix(GroupCount, GroupCount)
+            If Columns <> 0 Then
+                For CharCode = 1 To GroupCount
+                    Multipliers(CharCode) = 0
+                Next CharCode
+            Else
+                For ColumnCount = 1 To GroupCount
+                    For CharCode = 1 To GroupCount
+                        ' Targets carries the solution out of the previous solve, so it is cleared
+                        ' before the next unit vector is set.
+                        Targets(CharCode) = 0
+                    Next CharCode
+                    Targets(ColumnCount) = 1
+                    Call CurveFitMath.CholeskySolve(GroupCount, _
+                                                    SecondCode, _
+                                                    Height, _
+                                                    Baselines, _
+                                                    Errors, _
+                                                    Targets)
+                    ' The diagonal entry of the solved column, scaled by the variance, gives this
+                    ' parameter's standard error.
+                    Multipliers(ColumnCount) = System.Math.Sqrt(Targets(ColumnCount) * System.Math.Abs(Offset))
+
+                    ' Only the first ColumnCount entries are read here, and the result is
+                    ' mirrored. This fills the symmetric matrix once the outer loop ends.
+                    For CharCode = 1 To ColumnCount
+                        StdDev = Multipliers(ColumnCount) * Multipliers(CharCode)
+                        ' A zero product would divide by zero, so 1 is used instead.
+                        If StdDev = 0 Then
+                            StdDev = 1
+                        End If
+                        Matrix(ColumnCount, CharCode) = System.Math.Abs(Offset) * Targets(CharCode) / StdDev
+                        Matrix(CharCode, ColumnCount) = Matrix(ColumnCount, CharCode)
+                    Next CharCode
+                Next ColumnCount
+            End If
+        End If
+        ' Abs keeps this defined when Offset is the -1 singular marker; in that case Top = 1.
+        Top = System.Math.Sqrt(System.Math.Abs(Offset))
+        ShowInterval = FirstCode - GroupCount
+
+        ' With no degrees of freedom the margin is 0, so both limits equal the center value.
+        If ShowInterval > 0 Then
+            BottomMargin = System.Math.Abs(MathHelper2.InverseT(Coefficient / 2, ShowInterval))
+        Else
+            BottomMargin = 0
+        End If
+
+    End Sub
+#End Region
+
+
+#Region " Sub - Write Report Header "
+    Private Sub WriteReportHeader()
+
+        ' Marks the header as printed; RunIterations reprints it only after this returns to 0.
+        RowIndex = 1
+        ReportSettings.LayoutSettings.ReportStyle = 12 + LastIndex
+        HeData.TitleRuler = Rulers(1)
+        ReportPrinter.PrintReport(HeData)
+        ReportPrinter.ApplyTabsToSelection(Rulers(1), HeData)
+        ReportPrinter.SetPosition(HeData, 1, 1)
+        ReportPrinter.Commit(HeData)
+
+        ReportPrinter.WriteTitle(Labels(15), 0, HeData)
+        ReportPrinter.Commit(HeData)
+        ReportPrinter.SetPosition(HeData, 0, 0)
+        ReportPrinter.ApplyTabsToSelection(Rulers(2), HeData)
+        ReportPrinter.SetPosition(HeData, 1, 1)
+        ReportPrinter.WriteCell(Labels(27), 0, Labels(53), 0, Labels(19), 0, Labels(29), 0, Labels(35), 0, HeData)
+        ReportPrinter.WriteCell(Labels(28), 0, ReportSettings.ColumnLabels(ColumnIndex2), 0, ReportSettings.ColumnLabels(ColumnIndex2), 0, Heading, 0, Heading, 0, Labels(33), 0, HeData)
+        ReportPrinter.SetPosition(HeData, 0, 0)
+
+    End Sub
+#End Region
+
+
+#Region " Sub - Run Iterations "
+    Private Sub RunIterations()
+
+
+        If Reference = 0 Then
+            Exit Sub
+        End If
+        RowIndex = 0
+        ' RowIndex = 0 forces a header before the first row.
+        Call ReportPrinter.AddSection(144, 15, RowCount, SectionList)
+
+        ItemCount2 = 0
+        HeData.FirstSectionTitle = 1
+        For CurrentIndex = 1 To LastIndex
+            ' A progress note is written every 1000 rows.
+            If CurrentIndex Mod 1000 = 0 Then
+                AppHelpers.Tick()
+                RichTextHelper.AppendNote(Panel.RichTextBox_Notes, StringTable2.GetText(268331) & CurrentIndex)
+            End If
+
+            If RowIndex = 0 Then
+                Call WriteReportHeader()
+            End If
+
+            Call ComputeCorrelation()
+
+            ' -1.7E+308 marks a missing value. It is passed on to both limits and never used in
+            ' arithmetic.
+            If CenterValue <> -1.7E+308 Then
+                Perimeter = CenterValue + BottomMargin * Left
+                Area = CenterValue - BottomMargin * Left
+            Else
+                Perimeter = -1.7E+308
+                Area = -1.7E+308
+            End If
+
+            ReportPrinter.WriteCell(CurrentIndex, 0, Minimums(CurrentIndex), Alignment2, CenterValue, Alignment2, Area, Alignment2, Perimeter, Alignment2, RawValues(CurrentIndex), Alignment2, HeData)
+            ' When the page is full, the next row starts a new page with its header.
+            If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
+                RowIndex = 0
+            End If
+        Next CurrentIndex
+
+        ReportPrinter.Commit(HeData)
+
+    End Sub
+#End Region
+
+
+#Region " Sub - Summary Tables "
+
+    Private Sub WriteSummaryTable()
+
+        If Mode2 <> 1 Then
+            Exit Sub
+        End If
+        ReportSettings.LayoutSettings.ReportStyle = 20
+        HeData.TitleRuler = Rulers(1)
+        ReportPrinter.PrintReport(HeData)
+        ReportPrinter.ApplyTabsToSelection(Rulers(1), HeData)
+        ReportPrinter.SetPosition(HeData, 1, 1)
+        ReportPrinter.WriteTitle(Labels(13), 0, HeData)
+        ReportPrinter.Commit(HeData)
+        ' Index 0 is unused. Only the first four items are shown; slots beyond GroupCount stay
+        ' Nothing and print as empty cells.
+        ReDim Payload(4)
+        For ColumnIndex = 1 To 4
+            If ColumnIndex <= GroupCount Then
+                Payload(ColumnIndex) = Items(ColumnIndex)
+            End If
+        Next ColumnIndex
+
+        ReportPrinter.ApplyTabsToSelection(Rulers(4), HeData)
+        ReportPrinter.WriteCell(StringTable2.GetText(807781), 0, Labels(30), 0, "", 0, HeData)
+        ReportPrinter.WriteCell(Labels(28), 0, Labels(32), 0, Labels(32), 0, Payload(1), 0, Payload(2), 0, Payload(3), 0, Payload(4), 0, HeData)
+        ReportPrinter.SetPosition(HeData, 0, 0)
+        ReportPrinter.AddSection(144, 13, RowCount, SectionList)
+
+    End Sub
+
+    Private Sub WriteResultTable()
+
+        If Mode2 <> 1 Then
+            Exit Sub
+        End If
+
+        ReDim Extras(4)
+        For CharCode = 1 To GroupCount
+            If CharCode <= 4 Then
+                Extras(CharCode) = Means(CharCode)
+            End If
+        Next CharCode
+
+        ' The table header is reprinted before the row if the page is already full.
+        If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Then
+            WriteSummaryTable()
+        End If
+
+        ReportPrinter.WriteCell(ColorIndex, Alignment2, RangeStart, Alignment2, Gain, Alignment2, Extras(1), Alignment2, Extras(2), Alignment2, Extras(3), Alignment2, Extras(4), Alignment2, HeData)
+
+    End Sub
+#End Region
+
+
+End Class
+End Namespace

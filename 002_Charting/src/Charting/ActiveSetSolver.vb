@@ -1,0 +1,311 @@
+Namespace Charting
+Partial Friend NotInheritable Class ActiveSetSolver
+
+    Private SumX As Double
+    Private SentinelFlag As Integer
+    Private NullMarker As Double
+    Private SecondLast As Double
+    Private Last As Double
+    Private Minimum As Double
+    Private Maximum As Double
+    Private Average As Double
+    Private ItemCount2 As Integer
+    Private RowIndex As Integer
+    Private ShowInterval As Double
+    Private StdDev As Double
+    Private ColumnCount As Integer
+    Private Offset As Double
+    Private Scale As Double
+    Private PageNumber As Integer
+    Private BaseCount As Double
+    Private RightMargin As Double
+    Private SumOfSquares As Double
+    Private BottomMargin As Double
+    Private GroupIndex As Integer
+    Private PreviousValue As Double
+    Private RowState As Integer
+    Private EndIndex As Integer
+    Private LineCount As Integer
+    Private SectionIndex As Integer
+    Private XPosition As Double
+    Private YPosition As Double
+    Private Width As Double
+    Private Height As Double
+    Private Columns As Integer
+    Private Rows As Integer
+    Private SampleCount As Integer
+    Private CurrentResidual As Double
+    Private Slope As Double
+    Private Phase As Integer
+    Private Intercept As Double
+    Private IsCollecting As Integer
+    Private RangeStart As Double
+    Private RangeEnd As Double
+    Private FirstCode As Integer
+    Private SecondCode As Integer
+    Private ThirdCode As Integer
+    Private Mode As Integer
+    Private Flags As Integer
+    Private Title As String
+    Private Pass As Integer
+    Private Status As Integer
+    Private Footer As String
+    Private Kind As Integer
+    Private Level As Integer
+    Private Index As Integer
+    Private Category As Integer
+    Private Caption As String
+    Private CurrentPrefix As String
+    Private CurrentToken As String
+    Private [Option] As Integer
+    Private Format As String
+    Private CurrentLength As Integer
+    Private MaxLength As Integer
+    Private ItemLength As Integer
+    Private LongestItem As Integer
+    Private CurrentChar As String
+    Private Depth As Integer
+    Private InputLength As Integer
+    Private Prefix As String
+    Private Suffix As String
+    Private Left As Double
+    Private Top As Double
+    Private Repeat As Integer
+    Private Gap As Double
+    Private Ratio As Double
+    Private Bias As Double
+    Private Threshold As Double
+    Private Delta As Double
+    Private CenterValue As Double
+    Private Extent As Double
+    Private PosX As Integer
+    Private ModeFlag As Integer
+    Private Anchor As Integer
+    Private Alignment As Integer
+    Private Border As Integer
+    Private Padding As Integer
+    Private Spacing As Integer
+    Private HeaderRows As Integer
+    Private ErrorCount As Integer
+    Private FontSize As Integer
+    Private Dpi As Integer
+    Private DateText As String
+    Private Version As Integer
+    Private Revision As Integer
+    Private Author As String
+    Private Company As String
+    Private ArgIndex As Integer
+    Private CurrentIndex As Integer
+    Private ValidCount As Integer
+    Private LineBuffer As String
+    Private CellText As String
+    Private CellLabel As String
+    Private RowCount As Integer
+    Private Dimension As Integer
+    Private Section As Integer
+    Private Ordinate As Double
+    Private ColorIndex As Integer
+    Private LastIndex As Integer
+    Private Caption2 As String
+    Private HeaderText As String
+    Private Lines As Integer
+    Private Print As Integer
+    Private Cursor As Integer
+    Private Group As Integer
+    Private Mark As Integer
+    Private Key As String
+    Private LengthValue As Integer
+    Private Source As String
+    Private CharCode As Integer
+    Private Batch As Integer
+    Private GroupCount As Integer
+    Private MinWidth As Integer
+    Private Channel As Integer
+    Private Stride As Integer
+    Private LowerWindowCount As Integer
+    Private BandCount As Integer
+    Private Cycle As Integer
+    Private Heading As String
+    Private Coefficient As Double
+    Private Lower As Integer
+    Private Upper As Integer
+    Private Direction As Integer
+    Private Pivot As Integer
+    Private Reference As Integer
+    Private Sequence As Integer
+    Private Mode2 As Integer
+    Private Marker As Integer
+    Private Message As String
+    Private Smoothing As Double
+    Private Decay As Double
+    Private Damping As Double
+    Private Gain As Double
+    Private Suffix2 As String
+    Private OutputPrefix As String
+    Private ColumnIndex2 As Integer
+    Private Ceiling As Double
+    Private Alignment2 As Integer
+    Private ColumnSpan As Integer
+    Private ItemCount As Integer
+    Private Dataset As String
+    Private ColumnIndex As Integer
+    Private ColumnCursor As Integer
+    Private Path As String
+    Private Extension As String
+    Private Precedence As Integer
+    Private Mode3 As Integer
+    Private Opacity As Integer
+    Private Radius As Double
+    Private HeData As PlotData.HeType
+    Private ScatterInput As PlotData.ScatPlotInType
+    Private ScatterPlots As ChartStructures.ScatterPlotType()
+    Private SectionList As PlotData.SectionListType()
+    Private MatPrint As MatrixPrinter.MatPrintType
+    Private ArgumentArray As ValueModule.ValueType()
+    Private RowIndexes As Integer()
+    Private Calibration As PlotData.AnalysisRow
+    Private Rulers As PlotData.RulerType()
+    Private Labels As String()
+    Private Cells As Object()
+    Private Xs As Double()
+    Private MarkerArray As Double()
+    Private Zs As Double()
+    Private RawValues As Double()
+    Private PlotMaker As PlotData.ScatPlotMakeType
+    Private Entries As PlotData.VariableInfo()
+    Private Panel As BRAVATRO.PanelFrm
+    Private SortOrder As Integer()
+    Private Headers As String()
+    Private Area As Double
+    Private Perimeter As Double
+    Private Payload As Object()
+    Private Extras As Object()
+    Private Sheets As Object()
+    Private Matrix As Double(,)
+    Private Grid As Double(,)
+    Private Titles As String()
+    Private Items As String()
+    Private Samples As Double()
+    Private Captions As String()
+    Private Means As Double()
+    Private Weights As Double()
+    Private Baselines As Double()
+    Private Errors As Double()
+    Private Forecasts As Double()
+    Private Targets As Double()
+    Private Residuals As Double()
+    Private Multipliers As Double()
+    Private Offsets As Double()
+    Private Indexes As Integer()
+    Private Ordinals As Integer()
+    Private Labels2 As String()
+    Private Counts As Integer()
+    Private Descriptions As String()
+    Private Aliases As String()
+    Private ResultSeries As Double()
+    Private Keys As String()
+    Private Codes As String()
+    Private Ids As String()
+    Private Buffer As Double()
+    Private Positions As Integer()
+    Private Lengths As Integer()
+    Private RowLabels As String()
+    Private ColumnLabels As String()
+    Private Minimums As Double()
+    Private ValidValues As Double()
+
+#Region " Private Subroutines "
+
+    ''' <summary>
+    ''' Checks the last two entries of ResultSeries for the missing-value marker -1.7E+308. If Level
+    ''' is below 2, only Message is set and Level, SentinelFlag and NullMarker are left unchanged.
+    ''' </summary>
+    Private Sub CheckTrailingSentinels()
+        Message = ""
+        If (Level - 2 < 0) Then
+            Message = StringTable2.GetText(724141)
+            Exit Sub
+        Else
+            ' The entries read are at indexes Level - 1 and Level - 2, so with Level = 5 they are
+            ' ResultSeries(4) and ResultSeries(3).
+            Last = ResultSeries(Level - 1)
+            SecondLast = ResultSeries(Level - 2)
+            ' SentinelFlag is 1 when either entry is missing, not only when both are.
+            If (Last = -1.7E+308 Or SecondLast = -1.7E+308) Then
+                SentinelFlag = 1
+            Else
+                SentinelFlag = 0
+            End If
+
+            ' Level is lowered by one whether or not a missing value was found. A second call
+            ' therefore looks one entry further back: with Level = 5 the first call reads 4 and 3,
+            ' and the next reads 3 and 2.
+            Level = Level - 1
+            NullMarker = -1.7E+308
+            Exit Sub
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' Replaces each wrapped row label in Caption2 with its mean, wrapped by the same two texts.
+    ''' Arrays are read from index 1 to GroupCount. When GroupCount is 0, Caption2 is unchanged.
+    ''' </summary>
+    Private Sub BuildLabelRows()
+        For ColumnIndex = 1 To GroupCount
+            CellLabel = StringTable2.GetText(37187) & RowLabels(ColumnIndex) & StringTable2.GetText(36886)
+            ' With Alignment2 = 2 the mean is cut to single precision before it is turned into
+            ' text, so 1/3 appears as 0.3333333 rather than 0.333333333333333.
+            If Alignment2 = 2 Then
+                CellText = Trim(CStr(CSng(Means(ColumnIndex))))
+            Else
+                CellText = Trim(CStr(Means(ColumnIndex)))
+            End If
+            CellText = StringTable2.GetText(37187) & CellText & StringTable2.GetText(36886)
+            ' The replacements run one after another on the updated caption, so text put in for an
+            ' earlier row is searched again by later labels.
+            Caption2 = FormatHelpers.ReplaceAllOccurrences(0, Caption2, CellLabel, CellText)
+        Next ColumnIndex
+        ' ColumnIndex keeps its end value of GroupCount + 1 after the loop, because it is a field
+        ' and not a local.
+        CellText = ""
+        CellLabel = ""
+        LineBuffer = ""
+    End Sub
+#End Region
+
+#Region " Private Subroutines"
+
+    Private Sub CollectValidValues()
+        'counts the number of observations that are nonmissing
+        ValidCount = 0
+        ' SortOrder and ValidValues are sized LastIndex and filled from index 1. When LastIndex is
+        ' 0 the loop does not run and no plot is shown.
+        ReDim SortOrder(LastIndex)
+        RankUtilities.SortIndices2(LastIndex, RawValues, SortOrder)
+
+        'Get the data that will be used in the calculations
+        '  for this procedure. Remove the missing values.
+        ReDim ValidValues(LastIndex)
+        For CurrentIndex = 1 To LastIndex
+            ' The values are filtered after ordering, so ValidValues keeps the order given by
+            ' SortOrder with the missing ones dropped. For example, LastIndex = 4 with one missing
+            ' value gives ValidCount = 3.
+            If RawValues(SortOrder(CurrentIndex)) <> -1.7E+308 Then
+                ValidCount = ValidCount + 1
+                ValidValues(ValidCount) = RawValues(SortOrder(CurrentIndex))
+            End If
+        Next CurrentIndex
+
+        ' Only the first ValidCount entries are filled, and the ones above stay 0, which is why
+        ' ValidCount goes with the array. If every value is missing, no plot is shown.
+        If ValidCount > 0 Then
+            AppHelpers.Tick()
+            PlotDialogs.ShowProbabilityPlot(Entries(151), Entries(152), ColumnSpan, Dimension, Headers, ValidCount, ValidValues, StringTable2.GetText(526401) & OutputPrefix, Panel, 1, 0)
+        End If
+
+    End Sub
+
+#End Region
+End Class
+End Namespace

@@ -1,0 +1,245 @@
+Option Strict Off
+Option Explicit On
+Namespace Charting
+
+Partial Friend NotInheritable Class CapabilityAnalyzer
+	
+	Private Sub ComputeChartLimits()
+		
+		' Each segment gets a centre line and a spread. RangeChart = 0 uses the range factors,
+		' otherwise the sigma factors. rbar or sbar limits are filled to match and the other pair
+		' is zeroed.
+		For _segmentIndex = 1 To _segmentCount2
+			If _chartParams.RangeChart = 0 Then
+				_d3Constant = _chartParams.D3Mc
+				_cursorX = _cursorY
+				_totalCount = MathHelper2.LookupSigmaFactor(_chartParams.mincount(_segmentIndex), _sigmaFactors)
+				_tickOffset = MathHelper2.LookupValueFactor(_chartParams.mincount(_segmentIndex), _valuesArray)
+				_labelOffset = MathHelper.ScaleValue(_cursorX, _tickOffset)
+				_plotBottom = _centerFactorTable(_segmentIndex, _chartType)
+				_axisLength = _d3Constant * _centerLine2(_segmentIndex, _chartType)
+				_dotRadius = _totalCount * _centerLine2(_segmentIndex, _chartType)
+				_pixelScale = MathHelper.ScaleValue(_axisLength, _dotRadius)
+				' These copy the current plot extents before this segment's limits can widen them.
+				_scaleSum = _deltaValue
+				_varianceSum = _thresholdLow
+			Else
+				_yAxisMax = _plotLeft
+				_barWidth = _chartParams.F1Mc
+				_plotRight = MathHelper2.ComputeF1Factor(_chartParams.mincount(_segmentIndex))
+				_barHeight = MathHelper2.LookupScaledFactor(_chartParams.mincount(_segmentIndex), _plotRight)
+				_countCorrection = MathHelper.ScaleValue(_yAxisMax, _plotRight)
+				_f1Factor = MathHelper.ScaleValue(_barWidth, _barHeight)
+				_plotBottom = _covarianceMatrix(_segmentIndex, _chartType)
+				_axisLength = _barWidth * _centerLine2(_segmentIndex, _chartType)
+				_dotRadius = _barHeight * _centerLine2(_segmentIndex, _chartType)
+				_pixelScale = MathHelper.ScaleValue(_axisLength, _dotRadius)
+				_scaleSum = _residualMean
+				_varianceSum = _residualSum
+			End If
+			' rcenter and rsigma are written for every segment, even when PrimaryMult is 0 and no
+			' limit lines are stored.
+			_chartParams.rcenter(_segmentIndex) = _plotBottom
+			_chartParams.rsigma(_segmentIndex) = _pixelScale
+			
+			If _chartParams.PrimaryMult <> 0 Then
+				' Primary limits use _axisLength (factor times the segment spread), not
+				' _pixelScale. For example, a centre of 5, PrimaryMult 3 and _axisLength 1.2 give
+				' limits of 8.6 and 1.4.
+				_kurtosisValue = _plotBottom + _chartParams.PrimaryMult * _axisLength
+				_centerLine = _plotBottom - _chartParams.PrimaryMult * _axisLength
+				
+				If _chartParams.RangeChart = 0 Then
+					' The extents only ever grow: the upper bound rises to the upper limit and the
+					' lower bound falls to the lower limit, so every segment's limits fit on the
+					' plot.
+					If _thresholdLow < _kurtosisValue Then _thresholdLow = _kurtosisValue
+					If _deltaValue > _centerLine Then _deltaValue = _centerLine
+					_chartParams.rbarLow(_segmentIndex) = _centerLine
+					_chartParams.rbarUp(_segmentIndex) = _kurtosisValue
+					_chartParams.sbarLow(_segmentIndex) = 0
+					_chartParams.sbarUp(_segmentIndex) = 0
+				Else
+					If _residualSum < _kurtosisValue Then _residualSum = _kurtosisValue
+					If _residualMean > _centerLine Then _residualMean = _centerLine
+					_chartParams.rbarLow(_segmentIndex) = 0
+					_chartParams.rbarUp(_segmentIndex) = 0
+					_chartParams.sbarLow(_segmentIndex) = _centerLine
+					_chartParams.sbarUp(_segmentIndex) = _kurtosisValue
+				End If
+			End If
+			
+			AppHelpers.Tick()
+			
+			' Secondary limits only widen the extents. They are scaled by _pixelScale and are not
+			' stored in the chart parameters.
+			If _chartParams.SecondaryFlag Then
+				_kurtosisValue = _plotBottom + _chartParams.SecondaryMult * _pixelScale
+				_centerLine = _plotBottom - _chartParams.SecondaryMult * _pixelScale
+				
+				If _chartParams.RangeChart = 0 Then
+					If _thresholdLow < _kurtosisValue Then _thresholdLow = _kurtosisValue
+					If _deltaValue > _centerLine Then _deltaValue = _centerLine
+				Else
+					If _residualSum < _kurtosisValue Then _residualSum = _kurtosisValue
+					If _residualMean > _centerLine Then _residualMean = _centerLine
+				End If
+			End If
+			
+			Call ControlChartHelpers.ComputeRegressionLine(_segmentIndex, _chartParams.obscount, _chartParams.ChartType, _chartParams.RangeChart, _observations, _chartParams.arbar(_segmentIndex), _chartParams.brbar(_segmentIndex), _panelForm)
+			
+			AppHelpers.Tick()
+		Next 
+	End Sub
+	
+	Private Sub ComputeSpecLimits()
+		
+		' Spec limits widen the X-bar extents only when showspecs is exactly 1.
+		If _chartParams.showspecs = 1 Then
+			If _chartParams.UpperSpecFlag = -1 Then
+				
+				Call MathHelper.UpdateMinMax(_chartParams.UpperSpec, _rangeSpan, _modeValue)
+			End If
+			If _chartParams.LowerSpecFlag Then
+				
+				Call MathHelper.UpdateMinMax(_chartParams.LowerSpec, _rangeSpan, _modeValue)
+			End If
+		End If
+		
+		
+		' XSigma divides by the square root of MaxCount, while the extents below divide by each
+		' segment's mincount. A smaller subgroup therefore widens the plot beyond its stored
+		' limits. For example, with a spread of 2, MaxCount 4 and mincount 1, XSigma is 1, but at
+		' multiplier 3 the extent reaches 6 from the centre, not 3.
+		_muValue = Math.Sqrt(_chartParams.MaxCount)
+		For _segmentIndex = 1 To _segmentCount2
+			' A nonzero FixedMeanInt takes the centre from column 0 of _lowerLimits. Otherwise it
+			' comes from column 1.
+			If _chartParams.FixedMeanInt <> 0 Then
+				_plotBottom = _lowerLimits(_segmentIndex, 0)
+			Else
+				_plotBottom = _lowerLimits(_segmentIndex, 1)
+			End If
+			
+			_chartParams.XCenter(_segmentIndex) = _plotBottom
+			_chartParams.XSigma(_segmentIndex) = _centerLine2(_segmentIndex, _chartType) / _muValue
+			If _chartParams.PrimaryMult <> 0 Then
+				_chartParams.xbarUp(_segmentIndex) = _plotBottom + _chartParams.PrimaryMult * _chartParams.XSigma(_segmentIndex)
+				_chartParams.xbarLow(_segmentIndex) = _plotBottom - _chartParams.PrimaryMult * _chartParams.XSigma(_segmentIndex)
+				
+				_eigenScale = _chartParams.PrimaryMult * _centerLine2(_segmentIndex, _chartType) / Math.Sqrt(_chartParams.mincount(_segmentIndex))
+				If _modeValue < _plotBottom + _eigenScale Then _modeValue = _plotBottom + _eigenScale
+				If _rangeSpan > _plotBottom - _eigenScale Then _rangeSpan = _plotBottom - _eigenScale
+			End If
+			
+			If _chartParams.SecondaryFlag Then
+				_logValue = _plotBottom + _chartParams.SecondaryMult * _chartParams.XSigma(_segmentIndex)
+				_normValue = _plotBottom - _chartParams.SecondaryMult * _chartParams.XSigma(_segmentIndex)
+				_eigenScale = _chartParams.SecondaryMult * _centerLine2(_segmentIndex, _chartType) / Math.Sqrt(_chartParams.mincount(_segmentIndex))
+				If _modeValue < _plotBottom + _eigenScale Then _modeValue = _plotBottom + _eigenScale
+				If _rangeSpan > _plotBottom - _eigenScale Then _rangeSpan = _plotBottom - _eigenScale
+			End If
+			
+			Call ControlChartHelpers.ComputeRegressionLine(_segmentIndex, _chartParams.obscount, _chartParams.ChartType, _chartParams.RangeChart, _observations, _chartParams.axbar(_segmentIndex), _chartParams.BxBar(_segmentIndex), _panelForm)
+			
+		Next 
+		
+	End Sub
+	
+	Private Sub RenderCharts()
+		
+		Dim histogramData() As Double
+		Dim valueCount As Integer
+		Dim segmentData() As Double
+		Dim segmentValueCount As Integer
+		
+		With Me._panelForm
+			RichTextHelper.AppendNote(.RichTextBox_Notes, _captions(46))
+			
+		End With
+		
+		If _chartParams.ShowXBARplot Then
+			' _chartState selects the entry of _codeArray passed to the plots: 1 for the control
+			' charts and 2 for histograms.
+			_chartState = 1
+			BuildXbarPlot()
+		End If
+		If _chartParams.ShowEwmaXbar Then
+			_chartState = 1
+			BuildEwmaPlot()
+		End If
+		If _chartParams.ShowMA Then
+			_chartState = 1
+			BuildMovingAveragePlot()
+		End If
+		
+		If _chartParams.showCusum Then
+			_chartState = 1
+			DrawXbarChart()
+		End If
+		If _chartParams.ShowRplot Then
+			_chartState = 1
+			DrawRangeChart()
+		End If
+		If _chartParams.ShowEwmaR Then
+			_chartState = 1
+			DrawEwmaChart()
+		End If
+		
+		If _chartParams.ShowHistogram Then
+			_chartState = 2
+			
+			Select Case _chartParams.CalcRows.NumSegments
+				Case 0, 1
+					' NumVars * obscount is an upper bound on the raw values. Filling starts at
+					' index 1, and ReDim Preserve later trims the array to the count actually
+					' stored.
+					ReDim histogramData(_chartParams.NumVars * _chartParams.obscount)
+					valueCount = 0
+					For _obsIndex = 1 To _chartParams.obscount
+						' Observations with Segment 0 are left out of the histogram.
+						If _observations(_obsIndex).Segment > 0 Then
+							For _colorIndex = 1 To _observations(_obsIndex).NumRawData
+								valueCount = valueCount + 1
+								histogramData(valueCount) = _observations(_obsIndex).RawData(_colorIndex)
+							Next 
+						End If
+					Next 
+					
+					ReDim Preserve histogramData(valueCount)
+					
+					Call PlotDialogs.ShowHistogram("", _chartRecords(20).Values(0), CInt(_chartRecords(21).Values(0)), _chartRecords(20).ValueCount, _codeArray(_chartState), _axisLabels, valueCount, histogramData, StringTable2.GetText(39110), StringTable2.GetText(173078), _panelForm)
+				Case Else
+					For _segmentIndex = 1 To _chartParams.CalcRows.NumSegments
+						ReDim segmentData(_chartParams.NumVars * _chartParams.obscount)
+						' InputType 1 labels each segment by its first and last row. It takes
+						' precedence over the stage number used when StageType is 1.
+						If _chartParams.InputType = 1 Then
+							_currentLabel = StringTable2.GetText(874177) & _chartParams.CalcRows.rFirst(_segmentIndex) & StringTable2.GetText(819697) & _chartParams.CalcRows.RLast(_segmentIndex) & _captionText
+						ElseIf _chartParams.StageType = 1 Then 
+							_currentLabel = _captionText & StringTable2.GetText(820110) & _segmentIndex
+						Else
+							_currentLabel = _captionText
+						End If
+						
+						segmentValueCount = 0
+						For _obsIndex = 1 To _chartParams.obscount
+							If _observations(_obsIndex).Segment = _segmentIndex Then
+								For _colorIndex = 1 To _observations(_obsIndex).NumRawData
+									segmentValueCount = segmentValueCount + 1
+									segmentData(segmentValueCount) = _observations(_obsIndex).RawData(_colorIndex)
+								Next 
+							End If
+						Next 
+						
+						ReDim Preserve segmentData(segmentValueCount)
+						
+						Call PlotDialogs.ShowHistogram("", _chartRecords(20).Values(0), CInt(_chartRecords(21).Values(0)), _chartRecords(20).ValueCount, _codeArray(_chartState), _axisLabels, segmentValueCount, segmentData, StringTable2.GetText(39110) & _currentLabel, StringTable2.GetText(173078), _panelForm)
+					Next 
+			End Select
+			
+			
+		End If
+	End Sub
+End Class
+End Namespace

@@ -1,0 +1,256 @@
+Namespace Charting
+Partial Module ChartStructures
+
+	<Serializable()> Public Structure FillStructure
+		Implements ICloneable
+
+		'Fill structure defines a filled polygon.
+
+		Public Angle As Single, AngleLast As Single
+		Public AbsCenter As PointF
+		Public Bounds As RectangleF
+		Public BrushType As Integer
+		Public Center As PointF
+		Public CenterAngle As Single, CenterFlag As Integer, CenterLast As PointF
+		Public Gradient As GradientStructure
+		Public GradientType As Integer
+		Public Initialized As Boolean
+		Public IsColorBar As Boolean
+		Public LineWidth As Integer
+		Public Nodes As Integer
+		Public SolidColor As Color
+		Public Version As Integer
+		Public X() As Single, Y() As Single
+
+		''' <summary>
+		''' Writes Version, BrushType, GradientType, Angle, Center and SolidColor, then the
+		''' gradient's own string last. Bounds, the X and Y node points and the other fields are not
+		''' written, so they are not part of the saved form.
+		''' </summary>
+		Friend Function Serialize() As String
+
+			Dim d As String, e As String
+
+			d = Version.ToString
+			e = ReportSettings.FillDelimiter
+			d = d & e & Me.BrushType.ToString
+			d = d & e & GradientType.ToString
+			d = d & e & Angle.ToString
+			d = d & e & Center.X.ToString
+			d = d & e & Center.Y.ToString
+			d = d & e & SolidColor.ToArgb.ToString
+			d = d & e & Gradient.Serialize
+
+			Return d
+
+		End Function
+
+		''' <summary>
+		''' Gradient and the X and Y arrays hold references, so they are copied rather than assigned
+		''' to keep the clone apart from the original.
+		''' </summary>
+		Public Function Clone() As Object Implements System.ICloneable.Clone
+
+			Dim b As New FillStructure()
+			Dim c As New GradientStructure
+
+			b.Angle = Angle
+			b.AngleLast = AngleLast
+			b.AbsCenter = AbsCenter
+			b.Bounds = Bounds
+			b.BrushType = Me.BrushType
+			b.Center = Center
+			b.CenterAngle = CenterAngle
+			b.CenterFlag = CenterFlag
+			b.CenterLast = CenterLast
+			c = CType(Gradient.Clone, GradientStructure)
+			b.Gradient = CType(c, GradientStructure)
+			b.GradientType = GradientType
+			b.Initialized = Initialized
+			b.IsColorBar = IsColorBar
+			b.LineWidth = LineWidth
+			b.Nodes = Nodes
+			b.SolidColor = SolidColor
+			b.Version = Version
+			If X IsNot Nothing Then b.X = CType(X.Clone, Single())
+			If Y IsNot Nothing Then b.Y = CType(Y.Clone, Single())
+
+			Return b
+
+		End Function
+
+	End Structure
+
+	<Serializable()> Public Structure FiveNumberSummaryType
+		'Five number summary structure
+
+		Public Version As Integer
+		Public FenceType As Integer 'upper/lower, inner/outer Tukey fences
+		Public InnerFencePcnt As Double, OuterFencePcnt As Double 'Percent
+		Public OuterFence As Double, InnerFence As Double		'Tukey outliers
+		Public Percentile As Integer
+		Public UpperAdjacent As Double, UpperSevere As Double
+		Public N As Double
+		Public Q95 As Double, Q90 As Double, Q75 As Double, Q50 As Double, Q25 As Double, Q10 As Double, Q5 As Double
+		Public LowerAdjacent As Double, LowerSevere As Double
+		Public Mean As Double
+		Friend Sub Deserialize(ByVal d As String)
+
+			Dim e() As String
+			Dim f As Integer, g As Integer
+
+			'Read the structure from a file string d.
+
+			ReDim e(0)
+			e(0) = ""
+			f = LineParser.ParseFields(d, ReportSettings.SummaryDelimiter, e)
+			' A full record has nine fields. With eight or fewer, the nine stored fields are
+			' zeroed and every other field keeps its current value.
+			If f <= 8 Then 'just a skeleton file 
+				Version = 0
+				OuterFence = 0.0
+				InnerFence = 0.0
+				Percentile = 0
+				UpperAdjacent = 0.0
+				Q75 = 0.0
+				Q50 = 0.0
+				Q25 = 0.0
+				LowerAdjacent = 0.0
+				Exit Sub
+			End If
+
+			g = 0
+			g = g + 1 : Version = CInt(ColorConversion.ToDouble2(e(g)))
+			g = g + 1 : OuterFence = CDbl(ColorConversion.ToDouble2(e(g)))
+			g = g + 1 : InnerFence = CDbl(ColorConversion.ToDouble2(e(g)))
+			g = g + 1 : Percentile = CInt(ColorConversion.ToDouble2(e(g)))
+			g = g + 1 : UpperAdjacent = CDbl(ColorConversion.ToDouble2(e(g)))
+			g = g + 1 : Q75 = CDbl(ColorConversion.ToDouble2(e(g)))
+			g = g + 1 : Q50 = CDbl(ColorConversion.ToDouble2(e(g)))
+			g = g + 1 : Q25 = CDbl(ColorConversion.ToDouble2(e(g)))
+			g = g + 1 : LowerAdjacent = CDbl(ColorConversion.ToDouble2(e(g)))
+
+		End Sub
+
+		''' <summary>
+		''' Fields are read back by position, so this order must match Deserialize field for field.
+		''' FenceType, the fence percents, N, Q95, Q90, Q10, Q5, Mean and the severe values are not
+		''' written.
+		''' </summary>
+		Friend Function Serialize() As String
+
+			Dim d As String, e As String
+
+			e = ReportSettings.SummaryDelimiter
+			d = Version.ToString
+			d = d & e & OuterFence.ToString
+			d = d & e & InnerFence.ToString
+			d = d & e & Percentile.ToString
+			d = d & e & UpperAdjacent.ToString
+			d = d & e & Q75.ToString
+			d = d & e & Q50.ToString
+			d = d & e & Q25.ToString
+			d = d & e & LowerAdjacent.ToString
+			Return d
+
+		End Function
+	End Structure
+
+	<Serializable()> Public Structure FontType
+		Implements ICloneable
+
+		Public Version As Integer
+		Public Angle As Integer
+		Public Bold As Integer
+		Public FontName As String
+		Public ScreenFontNumber As Integer
+		Public PrinterFontNumber As Integer
+		Public Italics As Integer
+		Public Size As Integer
+		Public Underline As Integer
+		Friend Sub Deserialize(ByVal d As String)
+
+			'Input d = FTF$
+
+			Dim e() As String
+			Dim f As Integer, g As Integer
+
+			ReDim e(0)
+			e(0) = ""
+			f = LineParser.ParseFields(d, ReportSettings.FontDelimiter, e)
+			' An empty or one-field string gives a 10-point Times New Roman font with every other
+			' field zeroed.
+			If f <= 1 Then 'just a skeleton file 
+				Version = 0
+				Angle = 0
+				Bold = 0
+				FontName = "Times New Roman"
+				ScreenFontNumber = 0
+				PrinterFontNumber = 0
+				Italics = 0
+				Size = 10
+				Underline = 0
+				Exit Sub
+			End If
+
+			g = 0
+			g = g + 1 : Version = CInt(ColorConversion.ToDouble2(e(g)))
+			g = g + 1 : Angle = CInt(ColorConversion.ToDouble2(e(g)))
+			g = g + 1 : Bold = CInt(ColorConversion.ToDouble2(e(g)))
+			' FontName is taken as raw text, not a number. It is written unescaped, so a name
+			' containing FontDelimiter would shift every later field.
+			g = g + 1 : FontName = e(g)
+			g = g + 1 : ScreenFontNumber = CInt(ColorConversion.ToDouble2(e(g)))
+			g = g + 1 : PrinterFontNumber = CInt(ColorConversion.ToDouble2(e(g)))
+			g = g + 1 : Italics = CInt(ColorConversion.ToDouble2(e(g)))
+			g = g + 1 : Size = CInt(ColorConversion.ToDouble2(e(g)))
+			g = g + 1 : Underline = CInt(ColorConversion.ToDouble2(e(g)))
+
+		End Sub
+
+		Friend Function Serialize() As String
+
+			Dim d As String, e As String
+
+			d = ReportSettings.FontDelimiter
+			e = Version.ToString
+			e = e & d & Angle.ToString
+			e = e & d & Bold.ToString
+			e = e & d & FontName
+			e = e & d & ScreenFontNumber.ToString
+			e = e & d & PrinterFontNumber.ToString
+			e = e & d & Italics.ToString
+			e = e & d & Size.ToString
+			e = e & d & Underline.ToString
+
+			Return e
+
+		End Function
+		''' <summary>
+		''' Every field is a value type or a String, so a field-by-field copy shares nothing
+		''' changeable with the original.
+		''' </summary>
+		Public Function Clone() As Object Implements System.ICloneable.Clone
+			'Clone this structure
+
+			Dim b As New FontType
+
+			b.Version = Version
+			b.Version = Version
+			b.PrinterFontNumber = PrinterFontNumber
+			b.Bold = Bold
+			b.Angle = Angle
+			b.ScreenFontNumber = ScreenFontNumber
+			b.FontName = FontName
+			b.Bold = Bold
+			b.Italics = Italics
+			b.Size = Size
+			b.Underline = Underline
+
+			Return b
+
+		End Function
+
+	End Structure
+End Module
+End Namespace

@@ -1,0 +1,175 @@
+Namespace Charting
+Partial Module ColorConversion
+
+	''' <summary>
+	''' Fills entries 1 to 70 of the colour table. Entry 1 takes only two arguments, while the
+	''' others take a group code and two colours.
+	''' </summary>
+	Public Sub InitializeColorTable()
+
+		' Entries 2 to 30 share their group code. Their colour pairs match ButtonTable slots 2 to
+		' 30, so change both tables together.
+		Tolerances.LayoutConstants.Items(1).SetColors(-2, -16777216)
+		Tolerances.LayoutConstants.Items(2).SetColors(-3, -10066330, -16777216)
+		Tolerances.LayoutConstants.Items(3).SetColors(-3, -20047, -131072)
+		Tolerances.LayoutConstants.Items(4).SetColors(-3, -9807, -97536)
+		Tolerances.LayoutConstants.Items(5).SetColors(-3, -335, -4935168)
+		Tolerances.LayoutConstants.Items(6).SetColors(-3, -4522063, -14746112)
+		Tolerances.LayoutConstants.Items(7).SetColors(-3, -5113089, -16715778)
+		Tolerances.LayoutConstants.Items(8).SetColors(-3, -4673025, -15204098)
+		Tolerances.LayoutConstants.Items(9).SetColors(-3, -1986049, -6618882)
+		Tolerances.LayoutConstants.Items(10).SetColors(-3, -19981, -130857)
+		Tolerances.LayoutConstants.Items(11).SetColors(-3, -3355444, -10066330)
+		Tolerances.LayoutConstants.Items(12).SetColors(-3, -13421773, -16777216)
+		Tolerances.LayoutConstants.Items(13).SetColors(-3, -131072, -7602176)
+		Tolerances.LayoutConstants.Items(14).SetColors(-3, -97536, -7583744)
+		Tolerances.LayoutConstants.Items(15).SetColors(-3, -66816, -4935168)
+		Tolerances.LayoutConstants.Items(16).SetColors(-3, -14746112, -15692800)
+		Tolerances.LayoutConstants.Items(17).SetColors(-3, -16715778, -16743284)
+		Tolerances.LayoutConstants.Items(18).SetColors(-3, -15204098, -15925108)
+		Tolerances.LayoutConstants.Items(19).SetColors(-3, -6618882, -11140980)
+		Tolerances.LayoutConstants.Items(20).SetColors(-3, -130857, -7602057)
+		Tolerances.LayoutConstants.Items(21).SetColors(-3, -6710887, -13421773)
+		Tolerances.LayoutConstants.Items(22).SetColors(-3, -16777216, -16777216)
+		Tolerances.LayoutConstants.Items(23).SetColors(-3, -7602176, -16777216)
+		Tolerances.LayoutConstants.Items(24).SetColors(-3, -7583744, -16777216)
+		Tolerances.LayoutConstants.Items(25).SetColors(-3, -4935168, -16777216)
+		Tolerances.LayoutConstants.Items(26).SetColors(-3, -15692800, -16777216)
+		Tolerances.LayoutConstants.Items(27).SetColors(-3, -16743284, -16777216)
+		Tolerances.LayoutConstants.Items(28).SetColors(-3, -15925108, -16777216)
+		Tolerances.LayoutConstants.Items(29).SetColors(-3, -11140980, -16777216)
+		Tolerances.LayoutConstants.Items(30).SetColors(-3, -7602057, -16777216)
+		' Entries 31 to 70 form four blocks of ten, one per group code. Within a block, slots 2 to
+		' 10 repeat the colour pairs of entries 22 to 30, from the second colour of each of those
+		' entries, and only the first slot's colours differ.
+		Tolerances.LayoutConstants.Items(31).SetColors(-4, -8421505, -13421773)
+		Tolerances.LayoutConstants.Items(32).SetColors(-4, -16777216, -16777216)
+		Tolerances.LayoutConstants.Items(33).SetColors(-4, -131072, -7602176)
+		Tolerances.LayoutConstants.Items(34).SetColors(-4, -97536, -7583744)
+		Tolerances.LayoutConstants.Items(35).SetColors(-4, -66816, -4935168)
+		Tolerances.LayoutConstants.Items(36).SetColors(-4, -14746112, -15692800)
+		Tolerances.LayoutConstants.Items(37).SetColors(-4, -16715778, -16743284)
+		Tolerances.LayoutConstants.Items(38).SetColors(-4, -15204098, -15925108)
+		Tolerances.LayoutConstants.Items(39).SetColors(-4, -6618882, -11140980)
+		Tolerances.LayoutConstants.Items(40).SetColors(-4, -130857, -7602057)
+		Tolerances.LayoutConstants.Items(41).SetColors(-5, -8421505, -13421773)
+		Tolerances.LayoutConstants.Items(42).SetColors(-5, -16777216, -16777216)
+		Tolerances.LayoutConstants.Items(43).SetColors(-5, -131072, -7602176)
+		Tolerances.LayoutConstants.Items(44).SetColors(-5, -97536, -7583744)
+		Tolerances.LayoutConstants.Items(45).SetColors(-5, -66816, -4935168)
+		Tolerances.LayoutConstants.Items(46).SetColors(-5, -14746112, -15692800)
+		Tolerances.LayoutConstants.Items(47).SetColors(-5, -16715778, -16743284)
+		Tolerances.LayoutConstants.Items(48).SetColors(-5, -15204098, -15925108)
+		Tolerances.LayoutConstants.Items(49).SetColors(-5, -6618882, -11140980)
+		Tolerances.LayoutConstants.Items(50).SetColors(-5, -130857, -7602057)
+		Tolerances.LayoutConstants.Items(51).SetColors(-6, -8421505, -13421773)
+		Tolerances.LayoutConstants.Items(52).SetColors(-6, -16777216, -16777216)
+		Tolerances.LayoutConstants.Items(53).SetColors(-6, -131072, -7602176)
+		Tolerances.LayoutConstants.Items(54).SetColors(-6, -97536, -7583744)
+		Tolerances.LayoutConstants.Items(55).SetColors(-6, -66816, -4935168)
+		Tolerances.LayoutConstants.Items(56).SetColors(-6, -14746112, -15692800)
+		Tolerances.LayoutConstants.Items(57).SetColors(-6, -16715778, -16743284)
+		Tolerances.LayoutConstants.Items(58).SetColors(-6, -15204098, -15925108)
+		Tolerances.LayoutConstants.Items(59).SetColors(-6, -6618882, -11140980)
+		Tolerances.LayoutConstants.Items(60).SetColors(-6, -130857, -7602057)
+		' The last block uses code 9999 instead of continuing the negative sequence.
+		Tolerances.LayoutConstants.Items(61).SetColors(9999, -8421505, -10066330)
+		Tolerances.LayoutConstants.Items(62).SetColors(9999, -16777216, -16777216)
+		Tolerances.LayoutConstants.Items(63).SetColors(9999, -131072, -7602176)
+		Tolerances.LayoutConstants.Items(64).SetColors(9999, -97536, -7583744)
+		Tolerances.LayoutConstants.Items(65).SetColors(9999, -66816, -4935168)
+		Tolerances.LayoutConstants.Items(66).SetColors(9999, -14746112, -15692800)
+		Tolerances.LayoutConstants.Items(67).SetColors(9999, -16715778, -16743284)
+		Tolerances.LayoutConstants.Items(68).SetColors(9999, -15204098, -15925108)
+		Tolerances.LayoutConstants.Items(69).SetColors(9999, -6618882, -11140980)
+		Tolerances.LayoutConstants.Items(70).SetColors(9999, -130857, -7602057)
+
+	End Sub
+
+	''' <summary>
+	''' Gives each of the four symbol shapes the same 30 colour pairs, so ButtonTable is filled from
+	''' slot 1 to slot 120.
+	''' </summary>
+	Public Sub ApplySymbolShapes()
+
+		' Shapes must be indexable from 1 to 4.
+		For p As Int32 = 1 To 4
+
+			Dim sh As BRAVATRO.Enums._SymbolShapes = Tolerances.SymbolTable2.Shapes(p)
+			' This is the offset of each shape's block. For example, p = 3 gives 60, so that shape
+			' fills slots 61 to 90.
+			Dim ccCount As Int32 = 30 * (p - 1)
+
+			Tolerances.ButtonTable.Items(1 + ccCount).SetSymbol(sh, -1, -6710887)
+			Tolerances.ButtonTable.Items(2 + ccCount).SetSymbol(sh, -10066330, -16777216)
+			Tolerances.ButtonTable.Items(3 + ccCount).SetSymbol(sh, -20047, -131072)
+			Tolerances.ButtonTable.Items(4 + ccCount).SetSymbol(sh, -9807, -97536)
+			Tolerances.ButtonTable.Items(5 + ccCount).SetSymbol(sh, -335, -4935168)
+			Tolerances.ButtonTable.Items(6 + ccCount).SetSymbol(sh, -4522063, -14746112)
+			Tolerances.ButtonTable.Items(7 + ccCount).SetSymbol(sh, -5113089, -16715778)
+			Tolerances.ButtonTable.Items(8 + ccCount).SetSymbol(sh, -4673025, -15204098)
+			Tolerances.ButtonTable.Items(9 + ccCount).SetSymbol(sh, -1986049, -6618882)
+			Tolerances.ButtonTable.Items(10 + ccCount).SetSymbol(sh, -19981, -130857)
+			Tolerances.ButtonTable.Items(11 + ccCount).SetSymbol(sh, -3355444, -10066330)
+			Tolerances.ButtonTable.Items(12 + ccCount).SetSymbol(sh, -13421773, -16777216)
+			Tolerances.ButtonTable.Items(13 + ccCount).SetSymbol(sh, -131072, -7602176)
+			Tolerances.ButtonTable.Items(14 + ccCount).SetSymbol(sh, -97536, -7583744)
+			Tolerances.ButtonTable.Items(15 + ccCount).SetSymbol(sh, -66816, -4935168)
+			Tolerances.ButtonTable.Items(16 + ccCount).SetSymbol(sh, -14746112, -15692800)
+			Tolerances.ButtonTable.Items(17 + ccCount).SetSymbol(sh, -16715778, -16743284)
+			Tolerances.ButtonTable.Items(18 + ccCount).SetSymbol(sh, -15204098, -15925108)
+			Tolerances.ButtonTable.Items(19 + ccCount).SetSymbol(sh, -6618882, -11140980)
+			Tolerances.ButtonTable.Items(20 + ccCount).SetSymbol(sh, -130857, -7602057)
+			Tolerances.ButtonTable.Items(21 + ccCount).SetSymbol(sh, -6710887, -13421773)
+			Tolerances.ButtonTable.Items(22 + ccCount).SetSymbol(sh, -16777216, -16777216)
+			' In slots 23 to 30, the first colour repeats the second colour of slots 13 to 20, and
+			' the second colour is always the same value.
+			Tolerances.ButtonTable.Items(23 + ccCount).SetSymbol(sh, -7602176, -16777216)
+			Tolerances.ButtonTable.Items(24 + ccCount).SetSymbol(sh, -7583744, -16777216)
+			Tolerances.ButtonTable.Items(25 + ccCount).SetSymbol(sh, -4935168, -16777216)
+			Tolerances.ButtonTable.Items(26 + ccCount).SetSymbol(sh, -15692800, -16777216)
+			Tolerances.ButtonTable.Items(27 + ccCount).SetSymbol(sh, -16743284, -16777216)
+			Tolerances.ButtonTable.Items(28 + ccCount).SetSymbol(sh, -15925108, -16777216)
+			Tolerances.ButtonTable.Items(29 + ccCount).SetSymbol(sh, -11140980, -16777216)
+			Tolerances.ButtonTable.Items(30 + ccCount).SetSymbol(sh, -7602057, -16777216)
+
+		Next
+
+	End Sub
+
+	''' <summary>
+	''' Refreshes ten legend swatches and captions from ICL. X is 1 while the loop runs and 0 after
+	''' it. If any step throws, X is left at 1.
+	''' </summary>
+	Public Sub UpdateLegendControls(ByRef X As Int32, ByRef ICL As PlotData.ColorItem, ByRef PNL As BRAVATRO.PanelFrm)
+
+		X = 1
+
+		' ICL.Items, ICL.Labels and both control collections must accept indexes 1 to 10.
+		For g As Int32 = 1 To 10
+
+			' IC is reset before GetItemColors receives the item, so nothing is carried over from
+			' an earlier pass.
+			ICL.Items(g).IC = Tolerances.UnsetValue
+			Dim Ic As Int32 = -1
+			Dim colorValue As Int32 = Tolerances.UnsetValue
+
+			GetItemColors(Ic, colorValue, ICL.Items(g))
+
+			Dim swatches As Object = PNL.Controls(ResourceStrings.GetString(532647))
+			' X is read only after GetItemColors has run, so it reflects whatever that call left
+			' in the item. It is treated as an OLE colour value.
+			CallByName(swatches(g), ResourceStrings.GetString(532579), CallType.Let, ColorTranslator.FromOle(ICL.Items(g).X))
+			Dim captions As Object = PNL.Controls(ResourceStrings.GetString(532656))
+			' The property is set by late binding, so a wrong resource name fails only at run
+			' time.
+			CallByName(captions(g), ResourceStrings.GetString(318728), CallType.Let, ICL.Labels(g))
+
+		Next
+
+		X = 0
+
+	End Sub
+
+End Module
+End Namespace

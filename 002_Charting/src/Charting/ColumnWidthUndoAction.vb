@@ -1,0 +1,85 @@
+Imports FarPoint.Win.Spread
+Imports FarPoint.Win.Spread.UndoRedo
+
+Namespace Charting
+    Partial Friend NotInheritable Class ColumnWidthUndoAction
+        Inherits UndoAction
+        ' Fields
+        Private handleInsert As Boolean
+        Private spreadsheet As SheetView
+        Private colWidths As ValueModule.ColumnWidthState
+
+
+        ' Methods
+        Public Overrides Function PerformUndoAction(ByVal sender As Object) As Boolean
+            ' With handleInsert set, the inserted column is removed before the widths are applied.
+            If handleInsert = True Then
+                Me.unInsertColumn()
+            End If
+
+            Dim subCtr As Integer = 1
+            ' Entries are one-based, from 1 to EntryCount. Every column in every entry gets the
+            ' single NewWidth.
+            Do While subCtr <= Me.colWidths.EntryCount
+                Dim i As Integer
+                With colWidths.Entries(subCtr)
+                    For i = .FirstColumn To .LastColumn
+                        Me.spreadsheet.SetColumnWidth(i, Me.colWidths.NewWidth)
+                        Me.resizeColumnLock(i, Me.colWidths.NewWidth)
+                    Next
+                    subCtr = (subCtr + 1)
+                End With
+            Loop
+            Return True
+        End Function
+
+        Public Overrides Function Undo(ByVal sender As Object) As Boolean
+            ' This delete runs before the old widths are put back, so FirstColumn and LastColumn
+            ' apply to the sheet as it is after the delete.
+            Me.unInsertColumn()
+            Dim ctr1, ctr2 As Integer
+            For ctr1 = 1 To Me.colWidths.EntryCount
+                ctr2 = 0
+                With colWidths.Entries(ctr1)
+                    Dim i As Integer
+                    ' OldWidths is zero-based within each entry, so columns 4 to 6 read
+                    ' OldWidths(0) to OldWidths(2).
+                    For i = .FirstColumn To .LastColumn
+                        Me.spreadsheet.SetColumnWidth(i, .OldWidths(ctr2))
+                        Me.resizeColumnLock(i, .OldWidths(ctr2))
+                        ctr2 = ctr2 + 1
+                    Next
+                End With
+            Next
+            Return True
+        End Function
+
+        Private Sub unInsertColumn()
+            Dim COLVAR_HEADER As ImportSettings.FocusTarget
+            ' On the main sheet, variable info is shown and the Primary view is left before
+            ' deleting. Each sheet maps to its own focus target.
+            If Me.spreadsheet Is AppContext.ChartFormFactory.ActiveForm().GetMainSheet() Then
+                If Not AppContext.ChartFormFactory.ActiveForm().VarInfoShowingFlag Then
+                    AppContext.ChartFormFactory.ActiveForm().ShowVarInfo()
+                End If
+                If AppContext.ChartFormFactory.ActiveForm().CurrentViewMode = ImportSettings.ViewMode2.Primary Then
+                    AppContext.ChartFormFactory.ActiveForm().SetViewMode(ImportSettings.ViewMode2.Hidden)
+                End If
+                COLVAR_HEADER = ImportSettings.FocusTarget.MainSheet
+            ElseIf Me.spreadsheet Is AppContext.ChartFormFactory.ActiveForm().GetSecondarySheet() Then
+                COLVAR_HEADER = ImportSettings.FocusTarget.SecondarySheet
+            ElseIf Me.spreadsheet Is AppContext.ChartFormFactory.ActiveForm().GetPreviewSheet() Then
+                COLVAR_HEADER = ImportSettings.FocusTarget.PreviewSheet
+            End If
+
+            ' set ActiveCell and Selection
+            Me.spreadsheet.SetActiveCell(0, colWidths.Entries(1).FirstColumn)
+            ' Clearing first drops any earlier selection, so only one cell in the first entry's
+            ' first column is selected when DeleteSelectedColumns runs.
+            Me.spreadsheet.Models.Selection.ClearSelection()
+            Me.spreadsheet.Models.Selection.SetSelection(0, colWidths.Entries(1).FirstColumn, 1, 1)
+
+            AppContext.ChartFormFactory.ActiveForm().DeleteSelectedColumns(COLVAR_HEADER)
+        End Sub 'unInsertColumn
+    End Class
+End Namespace

@@ -1,0 +1,355 @@
+#Region "Imports statements"
+
+Imports Charting.PlotData
+Imports Charting.StatisticalTypes
+Imports Charting.ChartDataModule
+Imports Charting.ImportSettings
+Imports Charting.ValueModule
+Imports Charting.MatrixPrinter
+Imports Charting.ChartStructures
+Imports BRAVATRO
+
+#End Region
+
+Namespace Charting
+	Partial Friend NotInheritable Class ControlChartBuilder
+
+#Region "Variable definitions"
+		''' <summary>
+		''' Partial declarations of ControlChartBuilder share one member scope, so each name
+		''' declared here must be unique across all of them. As a Friend, NotInheritable class it is
+		''' reachable only inside its assembly and cannot be subclassed, so only the class's own
+		''' members can touch these Private fields.
+		''' </summary>
+		Private ScratchA As Double
+		''' <summary>
+		''' Until assigned, numeric fields read 0, Boolean fields False, and String and array fields
+		''' Nothing. Reading them early returns those defaults without error, but dereferencing a
+		''' Nothing throws.
+		''' </summary>
+		Private Height As Double
+
+		Private BreakParameters As BreakParmType
+		Private PointCount As Integer
+		Private MinX As Double
+		Private MaxX As Double
+		Private MinY As Double
+		Private MaxY As Double
+		Private OriginX As Double
+		Private TickCount As Integer
+		Private Scale As Double
+		Private RowCount As Integer
+		Private ChiLower As Double
+		Private ChiUpper As Double
+		Private RightMargin As Double
+		Private TopMargin As Double
+		Private Alpha As Double
+		''' <summary>
+		''' An array declared without bounds holds Nothing until ReDim or assignment. Indexing it or
+		''' reading its Length before then throws NullReferenceException, and UBound fails likewise.
+		''' </summary>
+		Private LabelTexts() As String
+		Private FirstIndex As Integer
+		Private LastIndex As Integer
+		Private CountTotal As Double
+		Private CpkSpread As Double
+		Private StepSize As Double
+		Private DegreesOfFreedom As Double
+		Private TitleText As String
+		Private Threshold As Double
+		Private Tolerance As Double
+		Private Ratio As Double
+		Private Spacing As Double
+		Private Slope As Double
+		Private Intercept As Double
+		Private SeriesValues() As Double
+		Private Sigma As Double
+		Private Mean As Double
+		Private Variance As Double
+		Private StdError As Double
+		Private ResidualValues() As Double
+		Private Coefficient As Double
+		Private Correlation As Double
+		Private Weight As Double
+		Private Deviation As Double
+		Private Cutoff As Double
+		Private SampleSize As Integer
+		Private GroupCount As Integer
+		Private GroupIndices() As Integer
+		Private Bias As Double
+		Private ColumnIndices() As Integer
+		Private RowIndices() As Integer
+		Private MinValue As Double
+		Private MaxValue As Double
+		Private Factor As Double
+		Private Precision As Double
+		Private BaseLine As Double
+		Private ScaleFactor As Double
+		Private CenterX As Double
+		Private _firstRow As Integer
+		Private PageCount As Integer
+		Private _errorMessage As String
+		Private _panel As PanelFrm
+		Private Header As HeType
+		Private LineIndex As Integer
+		Private ColorIndex As Integer
+		Private BinIndex As Integer
+		Private LabelIndex As Integer
+		Private XValues() As Double
+		Private YValues() As Double
+		Private ZValues() As Double
+		Private ScatterInput As ScatPlotInType
+		Private SelectedIndices() As Integer
+		Private Iteration As Integer
+		Private Generation As Integer
+		Private _pointIndex As Integer
+		Private Cycle As Integer
+		Private _lastRow As Integer
+		Private Index As Integer
+		Private Tension As Double
+		Private Damping As Double
+		Private PrimaryFactors() As FactorType
+		Private SecondaryFactors() As FactorType
+		Private TertiaryFactors() As FactorType
+		Private ExtraFactors() As FactorType
+		Private LeftFactors() As FactorType
+		Private RightFactors() As FactorType
+		Private TopFactors() As FactorType
+		Private BottomFactors() As FactorType
+		Private CenterFactors() As FactorType
+		Private OuterFactors() As FactorType
+		Private InnerFactors() As FactorType
+		Private AlphaFactors() As FactorType
+		Private BetaFactors() As FactorType
+		Private GammaFactors() As FactorType
+		Private DeltaFactors() As FactorType
+		Private ZoomFactor As Double
+		Private Opacity As Double
+		''' <summary>
+		''' Version, Anchor, Label and Cursor share names with common framework types. Inside this
+		''' class the unqualified name means the field, so the type of that name must be written
+		''' qualified here.
+		''' </summary>
+		Private Version As Integer
+		Private LowerBounds() As Double
+		Private UpperBounds() As Double
+		Private RunCount As Integer
+		Private Seed As Integer
+		Private Retries As Integer
+		Private Timeout As Integer
+		Private Description As String
+		Private Histogram() As Integer
+		Private Frequencies() As Integer
+		Private Degree As Integer
+		Private Capacity2 As Integer
+		Private Flags As Integer
+		Private Priority As Integer
+		Private Ordinate As Double
+		Private LayoutMode As Integer
+		Private PrintFormat As MatPrintType
+		Private Indent As Integer
+		Private PageWidth As Integer
+		Private PageHeight As Integer
+		Private MarginPixels As Integer
+		Private DpiResolution As Integer
+		Private ColumnWidth As Integer
+		Private RowHeight As Integer
+		Private Legends() As String
+		Private LegendPosition As Integer
+		Private Caption As String
+		Private ReferenceBaseline As Double
+		Private AxisOffset As Double
+		Private SeriesCount As Integer
+		Private ColorCount As Integer
+		Private SymbolCount As Integer
+		Private LineStyle As Integer
+		Private FontSize As Integer
+		Private LabelSize As Integer
+		Private TickSpacing As Integer
+		Private MinorTicks As Integer
+		Private MajorTicks As Integer
+		Private GridLines As Integer
+		Private AxisPositions() As Double
+		Private StartColumn As Integer
+		Private EndColumn As Integer
+		Private StartRow As Integer
+		Private EndRow As Integer
+		Private ViewportX As Integer
+		Private ViewportY As Integer
+		Private ViewportWidth As Integer
+		Private ViewportHeight As Integer
+		Private ZoomLevel As Integer
+		Private ResolutionLevel As Integer
+		Private TextAlignment As Integer
+		Private BorderWidth As Integer
+		Private BorderStyle As Integer
+		Private Anchor As Integer
+		Private Orientation As Integer
+		Private Alignment As Integer
+		Private DisplayMode As Integer
+		Private SortOrder As Integer
+		Private FilterMode As Integer
+		Private DecimalPlaces As Integer
+		Private Columns As Integer
+		Private Rows As Integer
+		Private Sections As Integer
+		Private IsVisible As Boolean
+		Private SectionIndices() As Integer
+		Private ColumnSpan As Integer
+		Private RowSpan As Integer
+		Private SortedIndices() As Integer
+		Private FilteredIndices() As Integer
+		Private PivotIndices() As Integer
+		Private Padding As Integer
+		Private Gap As Integer
+		Private ItemRecords() As PlotData.VariableInfo
+		Private _points() As Xbartype
+		Private AxisLabels() As String
+		Private SeriesNames() As String
+		Private Cells() As Object
+		Private ParameterCodes() As Integer
+		Private Gradient As Double
+		Private Curvature As Double
+		Private Skewness As Double
+		Private CountsPerGroup() As Integer
+		Private Kurtosis As Double
+		Private Eccentricity As Double
+		Private Centroid As Double
+		Private Radius As Double
+		Private _parameters As QCXbarParmsType
+		Private Reserved As Integer
+		Private IsLocked As Boolean
+		''' <summary>
+		''' ReDim Preserve on this and the other two-dimensional arrays can resize only the last
+		''' dimension. Changing the first dimension needs a plain ReDim, which discards the stored
+		''' contents.
+		''' </summary>
+		Private GridCells(,) As Object
+		Private EnabledFlags() As Boolean
+		Private Capacity As Integer
+		Private Lower As Double
+		Private Upper As Double
+		Private Midpoint As Double
+		Private Sequence As Integer
+		Private Samples() As Double
+		Private Matrix(,) As Double
+		Private CovarianceMatrix(,) As Double
+		Private Epsilon As Double
+		Private ProjectionMatrix(,) As Double
+		Private MeanX As Double
+		Private MeanY As Double
+		Private Buckets As Integer
+		Private Norm As Double
+		Private Pivot As Integer
+		Private Lambda As Double
+		Private Repeats As Integer
+		Private TitleFontName As String
+		Private AxisFormat As String
+		Private Tilt As Double
+		Private _messages() As String
+		Private _rulers() As RulerType
+		Private ThicknessPx As Integer
+		Private GridStep As Integer
+		Private Zoom As Double
+		Private DataRanges() As Double
+		Private Heatmap(,) As Double
+		Private Exponent As Double
+		Private Base As Double
+		Private DistanceMatrix(,) As Double
+		Private Radian As Double
+		Private SdStats(,) As Double
+		Private Translation As Double
+		Private Elasticity As Double
+		Private Inertia As Double
+		Private Viscosity As Double
+		Private SectionCount As Integer
+		Private SectionList() As SectionListType
+		Private Phase As Integer
+		Private Layer As Integer
+		Private Slot As Integer
+		Private CorrelationMatrix(,) As Double
+		Private BaseValues(,) As Double
+		Private ChartStats(,) As Double
+		Private Sensitivity As Double
+		Private ScatterPlots() As ScatterPlotType
+		Private Label As String
+		Private ScatterBuilder As ScatPlotMakeType
+		Private Angle As Double
+		Private Gains() As Double
+		Private Biases() As Double
+		Private Thresholds() As Double
+		Private Momentum() As Double
+		Private Bins() As Integer
+		Private Gain As Double
+		Private Attenuation As Double
+		Private Mode As Integer
+		Private Dispersion As Double
+		Private GridIndices(,) As Integer
+		Private Counter As Integer
+		Private Velocity As Double
+		Private Acceleration As Double
+		Private Position As Double
+		Private Displacement As Double
+		Private Timeline() As Double
+		Private Shift As Double
+		Private Pressure As Double
+		Private RangeB As Double
+		Private Humidity As Double
+		Private Density As Double
+		Private Porosity As Double
+		Private Codes() As Integer
+		Private Resolution As Double
+		Private Ordinal As Integer
+		Private Stress As Double
+		Private Marker As Integer
+		Private Factors() As FactorType
+		Private VariableInfo As VarInfoType
+		Private SampleValues() As ValueModule.ValueType
+		Private ReferenceValues() As ValueModule.ValueType
+		Private Keywords() As String
+		Private Aliases() As String
+		Private Gravity As Double
+		Private BinBoundary As Double
+		Private BinUpperBoundary As Double
+		Private Compliance As Double
+		Private Conductance As Double
+		Private Resistance As Double
+		Private BaseMeans(,) As Double
+		Private MeanTable(,) As Double
+		Private ErrorMatrix(,) As Double
+		Private Revision As Integer
+		Private CapturedValues() As Double
+		Private Ceiling As Double
+		Private Attributes() As Object
+		Private Bucket As Integer
+		Private Ramp As Double
+		Private Drift As Double
+		Private Noise As Double
+		Private Signal As Double
+		Private Quantiles() As Double
+		Private Percentiles() As Double
+		Private Units() As String
+		Private Tags() As String
+		Private Source As String
+		Private CurrentValue As Double
+		Private Arguments() As Object
+		Private Depth As Double
+		Private Length As Double
+		Private Amplitudes() As Double
+		Private Phases() As Double
+		Private Wavelength As Double
+		Private Harmonics() As Double
+		Private Omega As Double
+		Private Kappa As Double
+		Private Phi As Double
+		Private Cursor As Integer
+		Private Template As String
+		Private Build As Integer
+		Private Selection As Integer
+		Private Checksum As Integer
+
+#End Region
+
+	End Class
+
+End Namespace

@@ -1,0 +1,712 @@
+Imports System.Math
+Namespace Charting
+Partial Friend NotInheritable Class ControlChartCalculator
+
+    Private Sub Build2()
+        LimitRows(_chartParams.RowStop, _chartParams.CalcRows)
+        LimitRows(_chartParams.RowStop, _chartParams.ChartRows)
+        _chartParams.First = _chartParams.CalcRows.First
+        _chartParams.Last = _chartParams.CalcRows.Last
+        ' First and Last are widened to cover both the calculation rows and the chart rows, so
+        ' every charted row is read even outside the calculation span.
+        If _chartParams.ChartRows.Last > _chartParams.Last Then _chartParams.Last = _chartParams.ChartRows.Last
+        If _chartParams.ChartRows.First < _chartParams.First Then _chartParams.First = _chartParams.ChartRows.First
+        ' With no span left after limiting, this returns before any array is allocated.
+        If _chartParams.Last <= _chartParams.First Then
+            Caption = _labels(116)
+            Exit Sub
+        End If
+        ' For column-wise subgroups, NumVars becomes the subgroup width so the per-value loops
+        ' cover exactly the subgroup columns.
+        If _chartParams.InputType = 0 Then
+            CalculateSubgroupSizes()
+            FillOutputTable()
+            _chartParams.NumVars = _chartParams.SubgroupSize
+        End If
+        ' Arrays are sized Length + 1 so segments index from 1. In the second dimension, column 0
+        ' holds the fixed or chosen value and 1-3 the computed estimates.
+        Length = _chartParams.CalcRows.NumSegments
+        Zs = New Double(Length) {}
+        Xs = New Double(Length) {}
+        Ys = New Double(Length) {}
+        Ids = New Integer(Length) {}
+        Coefficients = New Double(Length) {}
+        CoefficientTable = New Double(Length, 3) {}
+        Covariance = New Double(Length, 3) {}
+        Inverse = New Double(Length, 3) {}
+        Vector = New Double(Length) {}
+        SecondaryCoefficients = New Double(Length, 3) {}
+        Jacobian = New Double(Length, 3) {}
+        Hessian = New Double(Length, 3) {}
+        Plane = New Double(Length, 3) {}
+        Volume = New Double(Length, 3) {}
+        Samples = New Double(Length) {}
+        Abscissa = New Double(Length) {}
+        Ordinate = New Double(Length) {}
+        If Level = 1 Then
+            Surface = New Double(Length, 3) {}
+            Transform = New Double(Length, 3) {}
+        End If
+        Errors = New Double(Length) {}
+        Weights = New Double(Length) {}
+        MeanTable = New Double(Length, 3) {}
+        Reflection = New Double(Length, 3) {}
+        Groups = New Integer(Length) {}
+        Slots = New Integer(Length) {}
+        Frequencies = New Double(_chartParams.NumVars) {}
+        _chartParams.mincount = New Integer(Length) {}
+        _chartParams.XCenter = New Double(Length) {}
+        _chartParams.XSigma = New Double(Length) {}
+        _chartParams.arbar = New Double(Length) {}
+        _chartParams.axbar = New Double(Length) {}
+        _chartParams.brbar = New Double(Length) {}
+        _chartParams.bxbar = New Double(Length) {}
+        _chartParams.rcenter = New Double(Length) {}
+        _chartParams.rsigma = New Double(Length) {}
+        _chartParams.Mean = New Double(Length) {}
+        _chartParams.Sigma = New Double(Length) {}
+        _chartParams.capcount = New Double(Length) {}
+        _chartParams.cl3Lower = New Double(Length) {}
+        _chartParams.cl3upper = New Double(Length) {}
+        _chartParams.cl4lower = New Double(Length) {}
+        _chartParams.cl4upper = New Double(Length) {}
+        _chartParams.PrcntUs = New Object(Length) {}
+        _chartParams.PrcntLs = New Object(Length) {}
+        _chartParams.bin = New ChartDataModule.LimitsType(Length, 7) {}
+        _chartParams.bincount = New Double(Length, 7) {}
+        _chartParams.cpk1 = New Object(Length) {}
+        _chartParams.cpk2 = New Object(Length) {}
+        _chartParams.cpk = New Object(Length) {}
+        _chartParams.CpValues = New Object(Length) {}
+        _chartParams.ztarget = New Object(Length) {}
+        _chartParams.zlower = New Object(Length) {}
+        _chartParams.zupper = New Object(Length) {}
+        _chartParams.cpLower = New Object(Length) {}
+        _chartParams.cpUpper = New Object(Length) {}
+        _chartParams.cpkLower = New Object(Length) {}
+        _chartParams.cpkUpper = New Object(Length) {}
+        _chartParams.Freq = New Integer(Length, 10) {}
+        _chartParams.xbarLow = New Double(Length) {}
+        _chartParams.xbarUp = New Double(Length) {}
+        _chartParams.sbarLow = New Double(Length) {}
+        _chartParams.sbarUp = New Double(Length) {}
+        _chartParams.rbarLow = New Double(Length) {}
+        _chartParams.rbarUp = New Double(Length) {}
+        _chartParams.Count = New Integer(Length) {}
+        Tags = New Integer(Length) {}
+        Permutation = New Integer(Length) {}
+        Ranks = New Integer(Length) {}
+        Seed = 1000
+        Exposure = 0
+        Residual = New Double(Seed) {}
+        ' Minimum trackers start at +1.7E+308 and maximum trackers at -1.7E+308, so the first
+        ' UpdateRange call replaces both. -1.7E+308 also marks "no value" in later fields.
+        Bias = 1.7E+308
+        MaxUpper = -1.7E+308
+        Mass = Bias
+        MaxSpecLimit = MaxUpper
+        Learning = 1.7E+308
+        Momentum = -1.7E+308
+        ' mincount starts at the largest possible count, so the smallest count seen in a segment
+        ' replaces it.
+        For RowIndex = 1 To Length
+            _chartParams.mincount(RowIndex) = _chartParams.NumVars
+        Next
+        _chartParams.MaxCount = 0
+        PValue = -1.7E+308
+        Tolerance = 1.7E+308
+        RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _labels(34))
+        If _chartParams.InputType = 0 Then
+            Arguments = New Object(_chartParams.SubgroupSize) {}
+            _chartParams.obscount = 0
+            _subgroups = New ChartDataModule.Xbartype(Sample) {}
+            Names = New String(Sample) {}
+            Descriptions = New String(Sample) {}
+            For i As Integer = 1 To Sample
+                Masks = New Boolean(_chartParams.SubgroupSize) {}
+                If i Mod 1000 = 0 Then
+                    AppHelpers.Tick()
+                    RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(874208) & i)
+                End If
+                ExportHelpers.CollectMissingFlags(i, _chartParams.SubgroupSize, Grid, Masks, Arguments, Sequence)
+                If Sequence <> 0 AndAlso _chartParams.LabelVar > 0 AndAlso Inputs(Maximum).IsMissing Then
+                    Sequence -= 1
+                End If
+                ' A row becomes an observation only when Sequence stays below the subgroup width.
+                ' Skipped rows take no observation number.
+                If Sequence < _chartParams.SubgroupSize Then
+                    _chartParams.obscount += 1
+                    RenderHeight = _chartParams.obscount
+                    _subgroups(_chartParams.obscount).Row = i
+                    _subgroups(_chartParams.obscount).Segment = -1
+                    ' Each row gets the last segment whose rFirst is at or before it: positive
+                    ' when the row is inside that segment's RLast, negative when it lies past it,
+                    ' and -1 when no segment starts at or before it. With segments 1 = rows 1-50
+                    ' and 2 = rows 51-100, row 75 ends as 2 and row 120 as -2. Every segment total
+                    ' below is guarded by RowIndex > 0, so rows with a negative segment are
+                    ' charted but never enter a segment's estimates.
+                    For PageNumber = 1 To _chartParams.CalcRows.NumSegments
+                        If _chartParams.CalcRows.rFirst(PageNumber) <= i Then
+                            If i <= _chartParams.CalcRows.RLast(PageNumber) Then
+                                _subgroups(_chartParams.obscount).Segment = PageNumber
+                            Else
+                                _subgroups(_chartParams.obscount).Segment = -PageNumber
+                            End If
+                        End If
+                    Next
+                    RowIndex = _subgroups(_chartParams.obscount).Segment
+                    _subgroups(_chartParams.obscount).Missing = Sequence
+                    If _chartParams.LabelVar > 0 Then
+                        Title = CStr(Grid(i, _chartParams.SubgroupSize + 1))
+                        If Title > "" Then
+                            Names(_chartParams.obscount) = Title
+                        Else
+                            Names(_chartParams.obscount) = Format(i, "")
+                        End If
+                    Else
+                        Names(_chartParams.obscount) = Format(i, "")
+                    End If
+                    If _chartParams.PointLabelVar > 0 Then
+                        Title = CStr(Grid(i, _chartParams.SubgroupSize + 2))
+                        If Title > "" Then
+                            Descriptions(_chartParams.obscount) = Title
+                        Else
+                            Descriptions(_chartParams.obscount) = ""
+                        End If
+                    Else
+                        Descriptions(_chartParams.obscount) = ""
+                    End If
+                    FontSize = 0
+                    Lift = 0.0R
+                    Humidity = 1.7E+308
+                    Density = -1.7E+308
+                    ReDim Preserve _subgroups(RenderHeight).RawData(_chartParams.NumVars)
+                    For PageNumber = 1 To _chartParams.NumVars
+                        If Masks(PageNumber) = False Then
+                            Pivot = CDbl(Arguments(PageNumber))
+                            Frequencies(PageNumber) = Pivot
+                            ' Tolerance and PValue track the overall minimum and maximum of every
+                            ' value read. Humidity and Density track only this row.
+                            MathHelper.UpdateRange(Pivot, Tolerance, PValue)
+                            MathHelper.UpdateRange(Pivot, Humidity, Density)
+                            Lift += Frequencies(PageNumber)
+                            FontSize += 1
+                            _subgroups(RenderHeight).RawData(FontSize) = Pivot
+                        End If
+                    Next
+                    _subgroups(RenderHeight).NumRawData = FontSize
+                    ReDim Preserve _subgroups(RenderHeight).RawData(FontSize)
+                    ' This is the spread of the present values in this row; a single value gives
+                    ' 0.
+                    _subgroups(RenderHeight).Range = Density - Humidity
+                    If RowIndex > 0 Then
+                        _chartParams.Count(RowIndex) += 1
+                        Ids(RowIndex) += FontSize
+                        MeanTable(RowIndex, 1) += Lift
+                        Coefficients(RowIndex) += _subgroups(RenderHeight).Range
+                    End If
+                    _subgroups(RenderHeight).Count = FontSize
+                    Lift /= FontSize
+                    _subgroups(RenderHeight).xbar = Lift
+                    ' The moving-average and EWMA fields start at the -1.7E+308 sentinel; ShowMA
+                    ' and ShowEwmaXbar fill the same fields.
+                    If _chartParams.ShowMA = 1 Then
+                        _subgroups(RenderHeight).Ewmaxbar = -1.7E+308
+                        _subgroups(RenderHeight).ExLimits.Upper = -1.7E+308
+                        _subgroups(RenderHeight).ExLimits.Lower = -1.7E+308
+                    End If
+                    If _chartParams.ShowEwmaXbar = 1 Then
+                        _subgroups(RenderHeight).Ewmaxbar = -1.7E+308
+                        _subgroups(RenderHeight).ExLimits.Upper = -1.7E+308
+                        _subgroups(RenderHeight).ExLimits.Lower = -1.7E+308
+                    End If
+                    If _chartParams.ShowEwmaR = 1 Then
+                        _subgroups(RenderHeight).EwmaRbar = -1.7E+308
+                        _subgroups(RenderHeight).ErLimits.Upper = -1.7E+308
+                        _subgroups(RenderHeight).ErLimits.Lower = -1.7E+308
+                    End If
+                    MathHelper.UpdateRange(_subgroups(RenderHeight).Range, Bias, MaxUpper)
+                    MathHelper.UpdateRange(_subgroups(RenderHeight).xbar, Mass, MaxSpecLimit)
+                    If FontSize > 0 And RowIndex > 0 AndAlso FontSize < _chartParams.mincount(RowIndex) Then
+                        _chartParams.mincount(RowIndex) = FontSize
+                    End If
+                    If FontSize > _chartParams.MaxCount Then _chartParams.MaxCount = FontSize
+                    If RowIndex > 0 AndAlso FontSize > Tags(RowIndex) Then
+                        Tags(RowIndex) = FontSize
+                    End If
+                    If RowIndex > 0 Then
+                        Slots(RowIndex) += 1
+                    End If
+                    If FontSize > 1 Then
+                        If RowIndex > 0 Then Groups(RowIndex) += 1
+                        RowCount = 0
+                        _subgroups(RenderHeight).StandardDeviation = 0.0R
+                        For PageNumber = 1 To _chartParams.NumVars
+                            If Masks(PageNumber) = False Then
+                                Deviation = Frequencies(PageNumber) - Lift
+                                Deviation *= Deviation
+                                _subgroups(RenderHeight).SSTotal += Deviation
+                                If RowIndex > 0 Then
+                                    Abscissa(RowIndex) += Deviation
+                                End If
+                                _subgroups(RenderHeight).StandardDeviation += Deviation
+                                If RowCount = 1 Then
+                                    _subgroups(RenderHeight).SsTotalCount += 1
+                                    If RowIndex > 0 Then
+                                        Ordinate(RowIndex) += 1.0R
+                                    End If
+                                End If
+                                RowCount = 1
+                            End If
+                        Next
+                        If _subgroups(RenderHeight).StandardDeviation > 0.0R Then
+                            ' This is the sample standard deviation with n - 1. Values 2, 4, 6
+                            ' give mean 4, squares sum 8 and s = sqrt(8 / 2) = 2.
+                            _subgroups(RenderHeight).StandardDeviation = Sqrt(_subgroups(RenderHeight).StandardDeviation / (FontSize - 1))
+                            If RowIndex > 0 Then
+                                Weights(RowIndex) += _subgroups(RenderHeight).StandardDeviation * _subgroups(RenderHeight).StandardDeviation * (FontSize - 1)
+                                Errors(RowIndex) += FontSize - 1
+                            End If
+                            MathHelper.UpdateRange(_subgroups(RenderHeight).StandardDeviation, Learning, Momentum)
+                            If RowIndex > 0 Then
+                                Vector(RowIndex) += _subgroups(RenderHeight).StandardDeviation
+                            End If
+                        End If
+                    Else
+                        ' Only the first column is checked, and Frequencies(1) is taken as the
+                        ' single value.
+                        If Masks(1) = False Then
+                            If RowIndex > 0 Then
+                                Xs(RowIndex) += 1
+                                Zs(RowIndex) += Frequencies(1)
+                                Ys(RowIndex) += Frequencies(1) * Frequencies(1)
+                            End If
+                        End If
+                    End If
+                End If
+            Next
+        Else
+            Arguments = New Object(Trials) {}
+            _chartParams.obscount = 0
+            _subgroups = New ChartDataModule.Xbartype(_chartParams.Last) {}
+            Names = New String(_chartParams.Last) {}
+            Descriptions = New String(_chartParams.Last) {}
+            For Row = _chartParams.First To _chartParams.Last
+                If Row Mod 1000 = 0 Then
+                    AppHelpers.Tick()
+                    RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(268331) & Row)
+                End If
+                If ConditionChecker.TryAdvance(Row) = True Then
+                    IsVisible = IsRowSelected(Row)
+                    If IsVisible = True Then
+                        ExportHelpers.ApplyRowValues(Row, Maximum, Inputs, Arguments, Sequence)
+                        If Sequence <> 0 Then
+                            If _chartParams.LabelVar > 0 AndAlso Inputs(Version).IsMissing Then
+                                Sequence -= 1
+                            End If
+                            If _chartParams.PointLabelVar > 0 AndAlso Inputs(Build).IsMissing Then
+                                Sequence -= 1
+                            End If
+                        End If
+                        If Sequence < _chartParams.NumVars Then
+                            _chartParams.obscount += 1
+                            RenderHeight = _chartParams.obscount
+                            _subgroups(_chartParams.obscount).Row = Row
+                            _subgroups(_chartParams.obscount).Segment = -1
+                            For PageNumber = 1 To _chartParams.CalcRows.NumSegments
+                                If _chartParams.CalcRows.rFirst(PageNumber) <= Row Then
+                                    If Row <= _chartParams.CalcRows.RLast(PageNumber) Then
+                                        _subgroups(_chartParams.obscount).Segment = PageNumber
+                                    Else
+                                        _subgroups(_chartParams.obscount).Segment = -PageNumber
+                                    End If
+                                End If
+                            Next
+                            RowIndex = _subgroups(_chartParams.obscount).Segment
+                            _subgroups(_chartParams.obscount).Missing = Sequence
+                            If _chartParams.LabelVar > 0 Then
+                                Title = CStr(Arguments(_chartParams.LabelVar))
+                                If Title > "" Then
+                                    Names(_chartParams.obscount) = Title
+                                Else
+                                    Names(_chartParams.obscount) = Format(Row, "")
+                                End If
+                            Else
+                                Names(_chartParams.obscount) = Format(Row, "")
+                            End If
+                            If _chartParams.PointLabelVar > 0 Then
+                                Title = CStr(Arguments(_chartParams.PointLabelVar))
+                                If Title > "" Then
+                                    Descriptions(_chartParams.obscount) = Title
+                                Else
+                                    Descriptions(_chartParams.obscount) = ""
+                                End If
+                            Else
+                                Descriptions(_chartParams.obscount) = ""
+                            End If
+                            FontSize = 0
+                            Lift = 0.0R
+                            Humidity = 1.7E+308
+                            Density = -1.7E+308
+                            ReDim Preserve _subgroups(RenderHeight).RawData(_chartParams.NumVars)
+                            For PageNumber = 1 To _chartParams.NumVars
+                                If Inputs(PageNumber).IsMissing = False Then
+                                    ' VarNo maps chart variable PageNumber to its column in
+                                    ' Arguments.
+                                    Pivot = CDbl(Arguments(Inputs(PageNumber).VarNo))
+                                    Frequencies(PageNumber) = Pivot
+                                    MathHelper.UpdateRange(Pivot, Tolerance, PValue)
+                                    MathHelper.UpdateRange(Pivot, Humidity, Density)
+                                    Lift += Frequencies(PageNumber)
+                                    FontSize += 1
+                                    _subgroups(RenderHeight).RawData(FontSize) = Pivot
+                                End If
+                            Next
+                            _subgroups(RenderHeight).NumRawData = FontSize
+                            ReDim Preserve _subgroups(RenderHeight).RawData(FontSize)
+                            _subgroups(RenderHeight).Range = Density - Humidity
+                            If RowIndex > 0 Then
+                                _chartParams.Count(RowIndex) += 1
+                                Ids(RowIndex) += FontSize
+                                MeanTable(RowIndex, 1) += Lift
+                                Coefficients(RowIndex) += _subgroups(RenderHeight).Range
+                            End If
+                            _subgroups(RenderHeight).Count = FontSize
+                            Lift /= FontSize
+                            _subgroups(RenderHeight).xbar = Lift
+                            If _chartParams.ShowMA = 1 Then
+                                _subgroups(RenderHeight).Ewmaxbar = -1.7E+308
+                                _subgroups(RenderHeight).ExLimits.Upper = -1.7E+308
+                                _subgroups(RenderHeight).ExLimits.Lower = -1.7E+308
+                            End If
+                            If _chartParams.ShowEwmaXbar = 1 Then
+                                _subgroups(RenderHeight).Ewmaxbar = -1.7E+308
+                                _subgroups(RenderHeight).ExLimits.Upper = -1.7E+308
+                                _subgroups(RenderHeight).ExLimits.Lower = -1.7E+308
+                            End If
+                            If _chartParams.ShowEwmaR = 1 Then
+                                _subgroups(RenderHeight).EwmaRbar = -1.7E+308
+                                _subgroups(RenderHeight).ErLimits.Upper = -1.7E+308
+                                _subgroups(RenderHeight).ErLimits.Lower = -1.7E+308
+                            End If
+                            MathHelper.UpdateRange(_subgroups(RenderHeight).Range, Bias, MaxUpper)
+                            MathHelper.UpdateRange(_subgroups(RenderHeight).xbar, Mass, MaxSpecLimit)
+                            If FontSize > 0 And RowIndex > 0 AndAlso FontSize < _chartParams.mincount(RowIndex) Then
+                                _chartParams.mincount(RowIndex) = FontSize
+                            End If
+                            If FontSize > _chartParams.MaxCount Then _chartParams.MaxCount = FontSize
+                            If RowIndex > 0 AndAlso FontSize > Tags(RowIndex) Then
+                                Tags(RowIndex) = FontSize
+                            End If
+                            If RowIndex > 0 Then
+                                Slots(RowIndex) += 1
+                            End If
+                            If FontSize > 1 Then
+                                If RowIndex > 0 Then Groups(RowIndex) += 1
+                                RowCount = 0
+                                _subgroups(RenderHeight).StandardDeviation = 0.0R
+                                For PageNumber = 1 To _chartParams.NumVars
+                                    If Inputs(PageNumber).IsMissing = False Then
+                                        Deviation = Frequencies(PageNumber) - Lift
+                                        Deviation *= Deviation
+                                        _subgroups(RenderHeight).SSTotal += Deviation
+                                        If RowIndex > 0 Then Abscissa(RowIndex) += Deviation
+                                        _subgroups(RenderHeight).StandardDeviation += Deviation
+                                        If RowCount = 1 Then
+                                            _subgroups(RenderHeight).SsTotalCount += 1
+                                            If RowIndex > 0 Then Ordinate(RowIndex) += 1.0R
+                                        End If
+                                        RowCount = 1
+                                    End If
+                                Next
+                                If _subgroups(RenderHeight).StandardDeviation > 0.0R Then
+                                    _subgroups(RenderHeight).StandardDeviation = Sqrt(_subgroups(RenderHeight).StandardDeviation / (FontSize - 1))
+                                    If RowIndex > 0 Then
+                                        Weights(RowIndex) += _subgroups(RenderHeight).StandardDeviation * _subgroups(RenderHeight).StandardDeviation * (FontSize - 1)
+                                        Errors(RowIndex) += FontSize - 1
+                                    End If
+                                    MathHelper.UpdateRange(_subgroups(RenderHeight).StandardDeviation, Learning, Momentum)
+                                    If RowIndex > 0 Then
+                                        Vector(RowIndex) += _subgroups(RenderHeight).StandardDeviation
+                                    End If
+                                End If
+                            Else
+                                If Inputs(1).IsMissing = False Then
+                                    If RowIndex > 0 Then
+                                        Xs(RowIndex) += 1
+                                        Zs(RowIndex) += Frequencies(1)
+                                        Ys(RowIndex) += Frequencies(1) * Frequencies(1)
+                                    End If
+                                End If
+                            End If
+                        End If
+                    End If
+                End If
+            Next
+            ' For an individuals chart under method 1 or 3, the value in the row just before First
+            ' is read into Cost. The first moving range can then reach back across the start of
+            ' the span. A missing value there leaves the -1.7E+308 sentinel.
+            If _chartParams.MaxCount = 1 AndAlso (_chartParams.CalcRows.Method = 1 Or _chartParams.CalcRows.Method = 3) Then
+                If _chartParams.First > 1 Then
+                    Results = New Object(1) {}
+                    ExportHelpers.ApplyRowValues(_chartParams.First - 1, Maximum, Inputs, Results, Sequence)
+                    If Inputs(1).IsMissing = False Then
+                        Cost = CDbl(Results(Inputs(1).VarNo))
+                    Else
+                        Cost = -1.7E+308
+                    End If
+                End If
+            End If
+        End If
+        ' GroupIds starts at Last and RankOrder at 0, so each ends as the lowest and highest row
+        ' of a segment. Abs counts rows past a segment toward it as well.
+        If Palette <> 0 Then
+            GroupIds = New Integer(Length) {}
+            For RowIndex = 1 To Length
+                GroupIds(RowIndex) = _chartParams.Last
+            Next
+            RankOrder = New Integer(Length) {}
+            For RenderHeight = 1 To _chartParams.obscount
+                RowIndex = Abs(_subgroups(RenderHeight).Segment)
+                If RowIndex > 0 Then
+                    Row = _subgroups(RenderHeight).Row
+                    If Row > RankOrder(RowIndex) Then
+                        RankOrder(RowIndex) = Row
+                    End If
+                    If Row < GroupIds(RowIndex) Then
+                        GroupIds(RowIndex) = Row
+                    End If
+                End If
+            Next
+        End If
+        AppHelpers.Tick()
+        If _chartParams.MaxCount <= 0 Or _chartParams.obscount < 1 Then
+            Caption = _labels(117)
+            Exit Sub
+        End If
+        ReDim Preserve _subgroups(_chartParams.obscount)
+        For RowIndex = 1 To Length
+            ' The constants come from the largest subgroup size over all rows, not per segment.
+            ' Individuals data uses n = 2, because each moving range spans two points.
+            If _chartParams.MaxCount > 1 Then
+                CombinedError = MathHelper2.GetD2(_chartParams.MaxCount, SubgroupWeights)
+                ChiSquare = MathHelper2.GetD3(_chartParams.MaxCount, Residuals)
+                CombinedSpread = MathHelper2.GetC4(_chartParams.MaxCount)
+                _chartParams.FirstMeanConstant = MathHelper2.GetF1(_chartParams.MaxCount, CombinedSpread)
+            Else
+                CombinedError = MathHelper2.GetD2(2, SubgroupWeights)
+                ChiSquare = MathHelper2.GetD3(2, Residuals)
+                CombinedSpread = MathHelper2.GetC4(2)
+                _chartParams.FirstMeanConstant = MathHelper2.GetF1(2, CombinedSpread)
+            End If
+            ' More than one degree of freedom is required; otherwise the pooled estimates are set
+            ' to zero.
+            If Ordinate(RowIndex) > 1.0R Then
+                Samples(RowIndex) = Abscissa(RowIndex) / Ordinate(RowIndex)
+                If Level = 1 Then
+                    Surface(RowIndex, 1) = Sqrt(Weights(RowIndex) / Errors(RowIndex))
+                End If
+            Else
+                Samples(RowIndex) = 0.0R
+                Surface(RowIndex, 1) = 0.0R
+            End If
+            ' With a largest subgroup of one value, each point's Range becomes the moving range
+            ' |previous - current|, and the range chart is switched off. Values 10, 13, 11 give
+            ' ranges sentinel, 3, 2 and Ratio 2.5. The loop runs over every observation regardless
+            ' of segment, so each segment gets the same Ratio.
+            If _chartParams.MaxCount = 1 Then
+                _chartParams.RangeChart = 0
+                RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _labels(133))
+                Rank = 0
+                Factor = 0.0R
+                If _chartParams.CalcRows.Method = 1 Or _chartParams.CalcRows.Method = 3 Then
+                    If _chartParams.First > 1 Then
+                        Rotation = Cost
+                    Else
+                        Rotation = -1.7E+308
+                    End If
+                Else
+                    Rotation = -1.7E+308
+                End If
+                For RenderHeight = 1 To _chartParams.obscount
+                    If RenderHeight Mod 1000 = 0 Then
+                        AppHelpers.Tick()
+                        RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(268331) & RenderHeight)
+                    End If
+                    Acceleration = _subgroups(RenderHeight).xbar
+                    If Rotation <> -1.7E+308 And Acceleration <> -1.7E+308 Then
+                        Rank += 1
+                        _subgroups(RenderHeight).Range = Abs(Rotation - Acceleration)
+                        MathHelper.UpdateRange(_subgroups(RenderHeight).Range, Bias, MaxUpper)
+                        Factor += _subgroups(RenderHeight).Range
+                    Else
+                        _subgroups(RenderHeight).Range = -1.7E+308
+                    End If
+                    ' A missing point keeps the previous value, so the next moving range spans the
+                    ' gap instead of restarting.
+                    If Acceleration <> -1.7E+308 Then
+                        Rotation = Acceleration
+                    End If
+                Next
+                AppHelpers.Tick()
+                If Rank > 0 Then
+                    Ratio = Factor / Rank
+                Else
+                    Ratio = 0.0R
+                End If
+            End If
+            If Ids(RowIndex) > 0 Then
+                ' The grand mean is copied to columns 1-3 so every chart variant shares one
+                ' centre.
+                Transform(RowIndex, 1) = MeanTable(RowIndex, 1) / Ids(RowIndex)
+                Transform(RowIndex, 2) = Transform(RowIndex, 1)
+                Transform(RowIndex, 3) = Transform(RowIndex, 1)
+            End If
+            If _chartParams.Count(RowIndex) > 0 Then
+                If _chartParams.MaxCount > 1 Then
+                    ' The average range fills columns 1-3 here, and the average s goes to Jacobian
+                    ' columns 2-3.
+                    Covariance(RowIndex, 2) = Coefficients(RowIndex) / _chartParams.Count(RowIndex)
+                    Covariance(RowIndex, 3) = Covariance(RowIndex, 2)
+                    Covariance(RowIndex, 1) = Covariance(RowIndex, 2)
+                    Jacobian(RowIndex, 3) = Vector(RowIndex) / _chartParams.Count(RowIndex)
+                    Jacobian(RowIndex, 2) = Jacobian(RowIndex, 3)
+                    Jacobian(RowIndex, 1) = Surface(RowIndex, 1)
+                Else
+                    Covariance(RowIndex, 2) = Ratio
+                    Covariance(RowIndex, 3) = Ratio
+                    Covariance(RowIndex, 1) = Ratio
+                    Jacobian(RowIndex, 3) = 0.0R
+                    Jacobian(RowIndex, 2) = 0.0R
+                    ' This is the sample variance from running sums, (sum of x² - n·mean²) / (n -
+                    ' 1), clipped at zero against rounding, then square-rooted and divided by
+                    ' GetC4(n). Values 2, 4, 6 give (56 - 48) / 2 = 4 and a standard deviation of
+                    ' 2 before the correction.
+                    If Xs(RowIndex) > 0.0R Then
+                        Zs(RowIndex) = Zs(RowIndex) / Xs(RowIndex)
+                        Jacobian(RowIndex, 1) = (Ys(RowIndex) - Zs(RowIndex) * Zs(RowIndex) * Xs(RowIndex)) / (Xs(RowIndex) - 1.0R)
+                        If Jacobian(RowIndex, 1) < 0.0R Then
+                            Jacobian(RowIndex, 1) = 0.0R
+                        End If
+                        Jacobian(RowIndex, 1) = Sqrt(Jacobian(RowIndex, 1))
+                        MinY = MathHelper2.GetC4(Xs(RowIndex))
+                        Surface(RowIndex, 1) = Jacobian(RowIndex, 1) / MinY
+                    End If
+                End If
+            End If
+            Select Case Category
+                Case 0
+                    If _chartParams.RangeChart = 0 Then
+                        ColumnIndex = 2
+                    Else
+                        ColumnIndex = 3
+                    End If
+                Case 1
+                    ColumnIndex = 1
+                Case 2, 3
+                    ColumnIndex = 0
+            End Select
+            PreviousCenter = CombinedSpread
+            _chartParams.ThirdMeanConstant = ChiSquare
+            InitialCenter = CombinedError
+            If Level = 1 Then
+                If DecimalPlaces = 0 Then
+                    Surface(RowIndex, 0) = 0.0R
+                Else
+                    If _chartParams.StageType = 0 Then
+                        Surface(RowIndex, 0) = _chartParams.FixedSigma
+                    Else
+                        If RowIndex <= Columns Then
+                            Surface(RowIndex, 0) = Upper(RowIndex)
+                        Else
+                            Surface(RowIndex, 0) = Upper(Rows)
+                        End If
+                    End If
+                End If
+            End If
+            ' The fixed sigma is turned into the expected average range (sigma × GetD2) and
+            ' expected average s (sigma × GetC4), so it can be compared with the observed columns.
+            Covariance(RowIndex, 0) = Surface(RowIndex, 0) * InitialCenter
+            If Layer = 1 Then
+                Jacobian(RowIndex, 0) = Surface(RowIndex, 0)
+            Else
+                Jacobian(RowIndex, 0) = Surface(RowIndex, 0) * PreviousCenter
+            End If
+            If Level = 1 Then
+                If _chartParams.FixedMeanInt = 0 Then
+                    Transform(RowIndex, 0) = 0.0R
+                Else
+                    If _chartParams.StageType = 0 Then
+                        Transform(RowIndex, 0) = _chartParams.fixedxbar
+                    Else
+                        If RowIndex <= Rows Then
+                            Transform(RowIndex, 0) = Lower(RowIndex)
+                        Else
+                            Transform(RowIndex, 0) = Lower(Rows)
+                        End If
+                    End If
+                End If
+            End If
+            AppHelpers.Tick()
+            Plane(RowIndex, 0) = Surface(RowIndex, 0)
+            CoefficientTable(RowIndex, 0) = Covariance(RowIndex, 0)
+            SecondaryCoefficients(RowIndex, 0) = Jacobian(RowIndex, 0)
+            MeanTable(RowIndex, 0) = Transform(RowIndex, 0)
+            ' These lines convert the average range and the average s into sigma estimates by
+            ' dividing by GetD2 and GetC4. For n = 5, an average range of 4.652 / 2.326 gives
+            ' sigma 2.
+            Surface(RowIndex, 2) = Covariance(RowIndex, 2) / InitialCenter
+            Surface(RowIndex, 3) = Jacobian(RowIndex, 3) / PreviousCenter
+            Surface(RowIndex, 1) = Jacobian(RowIndex, 1)
+            For PageNumber = 1 To 3
+                Plane(RowIndex, PageNumber) = Surface(RowIndex, PageNumber)
+                SecondaryCoefficients(RowIndex, PageNumber) = Jacobian(RowIndex, PageNumber)
+                MeanTable(RowIndex, PageNumber) = Transform(RowIndex, PageNumber)
+                CoefficientTable(RowIndex, PageNumber) = Covariance(RowIndex, PageNumber)
+            Next
+        Next
+        ' From here on, column 0 holds the working sigma and centre for each segment: the chosen
+        ' estimate, and the grand mean unless a fixed mean is set.
+        If Level = 1 Then
+            For RowIndex = 1 To Length
+                Surface(RowIndex, 0) = Plane(RowIndex, ColumnIndex)
+                If _chartParams.FixedMeanInt = 0 Then
+                    Transform(RowIndex, 0) = MeanTable(RowIndex, 1)
+                Else
+                    Transform(RowIndex, 0) = MeanTable(RowIndex, 0)
+                End If
+            Next
+        End If
+        ' For each change of segment between consecutive observations, the number of the
+        ' observation before the change is appended to Comment. Segment values 1, 1, 2 append 2.
+        If Level = 2 Then
+            If Length > 1 Then
+                Dim currentSegment As Integer = 1
+                For obsIndex As Integer = 1 To _chartParams.obscount
+                    If _subgroups(obsIndex).Segment <> currentSegment Then
+                        Dim lastObs As Integer = obsIndex - 1
+                        Comment = Comment & StringTable2.GetText(50052) & lastObs.ToString() & StringTable2.GetText(820160)
+                        currentSegment = _subgroups(obsIndex).Segment
+                    End If
+                Next
+            Else
+                Comment = ""
+            End If
+        End If
+        ' Moving-average and EWMA extremes are seeded so the limit routines can widen them from
+        ' the first value.
+        _chartParams.MAmin = 1.7E+308
+        _chartParams.MAmax = -1.7E+308
+        _chartParams.xewmamin = 1.7E+308
+        _chartParams.xewmamax = -1.7E+308
+        _chartParams.REWMAmin = 1.7E+308
+        _chartParams.REWMAmax = -1.7E+308
+        Tally = 1
+        _chartParams.ChartType = 0
+        ComputeControlLimits2()
+        CountRunExceptions()
+        ComputeControlLimits()
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,261 @@
+Namespace Charting
+Partial Friend NotInheritable Class CorrelogramReport
+
+    Private Sub RunDeconvolution()
+        Layer = PrimaryCount + Gap * ColumnFactor + Batch + Track * ColumnFactor
+        Column = Chunk + Lane * ColumnFactor + Batch + Track * ColumnFactor
+        Inputs = New Double(Layer) {}
+        Proportions = New Double(Column) {}
+        Dim lagCount As Integer = MathHelper.ScaleValue(ExtraCount, 1)
+        Row = lagCount
+        Outputs = New Double(Row) {}
+
+        Call ArimaModule.ComputeMaPolynomial(Row, PrimaryCount, Gap, Batch, Track, ColumnFactor, Chunk, Lane, Layer, Column, Medians, Means, Quantiles, QuaternaryWeights, Outputs, Inputs, Proportions)
+
+
+        Call ComputeResiduals()
+
+        Cell = Marker
+        BandWidth = Layer + Column + 4
+        Flag = BandWidth + 1 + Cell + BandWidth + 2
+        Predictions = New Double(Flag) {}
+        ScratchA = New Double(Flag) {}
+        Lower = New Double(Flag) {}
+        Offset2 = BandWidth + 1
+
+        For Me.Count = 1 To Cell
+            If (Me.Count Mod 100) = 0 Then
+
+                Call AppHelpers.Tick()
+
+            End If
+            Bucket = Me.Count + Offset2
+            If (Shelf = 1 Or Band = 1) Then
+                Predictions(Bucket) = InitialValues(Me.Count)
+            Else
+                Predictions(Bucket) = Samples(Me.Count)
+            End If
+
+        Next Me.Count
+        Call ArimaModule.ForwardBackwardPass(ScratchA, Predictions, Lower, Inputs, Means, Proportions, QuaternaryWeights, 1, Offset2, Cell, Flag, BandWidth, Layer, Column, 0, 0, ResultValue)
+        ' A result of -100 ends the run before forecasts are built, and Sequence is left unset.
+        If (ResultValue = -100.0#) Then
+
+            Call HandleEstimationFailure()
+
+            Exit Sub
+
+        End If
+        Position2 = Cell + ExtraCount
+        Weights = New Double(Position2) {}
+
+        For Me.Count = 1 To Position2
+            Bucket = Me.Count + Offset2
+
+            For Me.InnerIndex = 1 To Layer
+                [Step] = Bucket - Me.InnerIndex
+                ' A lag that falls inside the observed span reads the filtered series. Beyond it,
+                ' earlier forecasts are used; Count - InnerIndex is then above Cell, so the index
+                ' stays positive.
+                If ([Step] <= Cell + Offset2) Then
+                    Weights(Me.Count) = Weights(Me.Count) + Inputs(Me.InnerIndex) * Predictions([Step])
+                Else
+                    Weights(Me.Count) = Weights(Me.Count) + Inputs(Me.InnerIndex) * Weights(Me.Count - Me.InnerIndex)
+                End If
+
+            Next Me.InnerIndex
+
+            For Me.InnerIndex = 1 To Column
+                [Step] = Bucket - Me.InnerIndex
+                ' Moving-average terms count only inside the observed span. Past it, their
+                ' contribution is dropped.
+                If ([Step] <= Cell + Offset2) Then
+                    Weights(Me.Count) = Weights(Me.Count) - Proportions(Me.InnerIndex) * ScratchA([Step])
+                End If
+
+            Next Me.InnerIndex
+
+        Next Me.Count
+
+        Call AppHelpers.Tick()
+
+        ' This adds back exactly the trend or mean that ComputeResiduals removed.
+        If (Band = 1) Then
+
+            For Me.Bucket = 1 To Position2
+                Weights(Bucket) = Weights(Bucket) + Speed + Momentum * RankValues(Bucket)
+            Next
+
+        Else
+            If (Shelf = 1) Then
+
+                For Me.Bucket = 1 To Position2
+                    Weights(Bucket) = Weights(Bucket) + Power
+                Next
+
+            End If
+        End If
+        Spans2 = New Double(Position2) {}
+        Cumulative = New Double(Position2) {}
+        Differences = New Double(lagCount) {}
+        Differences(0) = Energy
+
+        For Me.Bucket = 1 To lagCount
+            ' This is a running sum of Energy times squared weights, square-rooted below. With
+            ' Energy 2 and Outputs(1) 0.5, entry 1 is 2.5, which becomes about 1.58.
+            Differences(Me.Bucket) = Differences(Me.Bucket - 1) + Energy * Outputs(Me.Bucket) * Outputs(Me.Bucket)
+        Next
+
+        Call AppHelpers.Tick()
+
+        For Me.Bucket = 1 To lagCount
+            Differences(Me.Bucket) = Math.Sqrt(Differences(Me.Bucket))
+        Next
+
+        Force = 1.0# - Beta / 2.0#
+        Angle = MathHelper2.ToAbsoluteValue(Force)
+        Abscissas2 = New Double(SeriesLength) {}
+        Mean = 0.0#
+
+        For Me.Count = 1 To Position2
+            If (Me.Count <= Cell) Then
+                Spans2(Me.Count) = Weights(Me.Count) + Angle * Differences(1)
+                Cumulative(Me.Count) = Weights(Me.Count) - Angle * Differences(1)
+            Else
+                ' Differences is read up to index ExtraCount here, so lagCount must be at least
+                ' ExtraCount.
+                Spans2(Me.Count) = Weights(Me.Count) + Angle * Differences(Me.Count - Cell)
+                Cumulative(Me.Count) = Weights(Me.Count) - Angle * Differences(Me.Count - Cell)
+            End If
+            If (UseLog = 1) Then
+                ' Limits are built before the base-10 back-transform, so the bands are symmetric
+                ' only on the log scale.
+                Weights(Me.Count) = 10.0# ^ Weights(Me.Count)
+                Cumulative(Me.Count) = 10.0# ^ Cumulative(Me.Count)
+                Spans2(Me.Count) = 10.0# ^ Spans2(Me.Count)
+            End If
+
+            If (Me.Count <= SeriesLength) Then
+                If (UseLog = 1) Then
+                    ' Samples hold logs here, so the residual is taken in original units.
+                    Abscissas2(Me.Count) = 10.0# ^ Samples(Me.Count) - Weights(Me.Count)
+                Else
+                    Abscissas2(Me.Count) = Samples(Me.Count) - Weights(Me.Count)
+                End If
+                Mean = Mean + Abscissas2(Me.Count)
+            End If
+
+        Next
+
+        Call AppHelpers.Tick()
+
+        If (SeriesLength > 0) Then
+            Mean = Mean / SeriesLength
+        End If
+
+        Sequence = 1
+
+    End Sub
+
+    Private Sub ComputeRegression()
+        Weight = 0.0#
+        Mass = 0.0#
+
+        For Me.LastIndex = 1 To Stations
+            Area = InitialValues(Me.LastIndex)
+            Volume = Me.LastIndex
+            Weight = Weight + Volume
+
+            Mass = Mass + Area
+
+        Next
+
+        Call AppHelpers.Tick()
+
+        Power = Mass / Stations
+        Weight = Weight / Stations
+        Viscosity = 0.0#
+        Density = 0.0#
+        Moisture = 0.0#
+
+        For Me.LastIndex = 1 To Stations
+            Area = InitialValues(Me.LastIndex) - Power
+            Volume = Me.LastIndex - Weight
+            Viscosity = Viscosity + Volume * Area
+
+            Density = Density + Volume * Volume
+
+            Moisture = Moisture + Area * Area
+
+        Next
+
+        Momentum = 0.0#
+
+        If (Density > 0.000000001) Then
+            ' With Stations 1, Density is 0 and the slope stays 0. For values 2, 4, 6, the slope
+            ' is 2 and the intercept 0.
+            Momentum = Viscosity / Density
+        End If
+
+        Speed = Power - Momentum * Weight
+
+    End Sub
+
+    Private Sub ComputeResiduals()
+        For Me.LastIndex = 1 To Marker
+            If (Band = 1) Then
+                ' Samples overwrite InitialValues here. With neither flag set, InitialValues is
+                ' left unchanged.
+                InitialValues(Me.LastIndex) = Samples(Me.LastIndex) - (Speed + Momentum * RankValues(Me.LastIndex))
+            ElseIf (Shelf = 1) Then
+
+                InitialValues(Me.LastIndex) = Samples(Me.LastIndex) - Power
+            End If
+
+        Next
+    End Sub
+
+    Private Sub RunIterations()
+        Phase = 1
+
+        For Me.Cycle = 1 To Batch
+            DifferenceSeries()
+
+            If (Len(ErrorMessage) > 0) Then Exit Sub
+
+        Next
+
+        Call AppHelpers.Tick()
+
+        Phase = ColumnFactor
+
+        ' The Batch passes at lag 1 run first, then the Track passes at lag ColumnFactor.
+        For Me.Cycle = 1 To Track
+            DifferenceSeries()
+
+            If (Len(ErrorMessage) > 0) Then Exit Sub
+
+        Next
+
+    End Sub
+
+    Private Sub DifferenceSeries()
+        ' Stations shrinks before the length check and stays reduced if the check fails.
+        Stations = Stations - Phase
+        If (Stations < PrimaryCount + Chunk + Gap + Lane) Then
+            ErrorMessage = StringTable2.GetText(807484)
+            Exit Sub
+        End If
+
+        For Me.LastIndex = 1 To Stations
+            ' An ascending in-place update is safe because each step reads index LastIndex +
+            ' Phase, which has not yet been overwritten. For example, 3, 5, 9 at lag 1 becomes 2,
+            ' 4, and Stations drops to 2.
+            InitialValues(Me.LastIndex) = InitialValues(Me.LastIndex + Phase) - InitialValues(Me.LastIndex)
+
+        Next
+
+    End Sub
+
+End Class
+End Namespace

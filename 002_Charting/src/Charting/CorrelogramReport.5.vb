@@ -1,0 +1,195 @@
+Namespace Charting
+Partial Friend NotInheritable Class CorrelogramReport
+#Region "Variables"
+    '   used to store error messages
+
+#End Region
+
+#Region "Variable Initialization"
+
+    Private Sub SolveNormalEquations()
+#Region "Variable Initializations"
+
+        ReDim Grid(MatrixSize, MatrixSize)
+        ReDim Coefficients(MatrixSize)
+        ReDim Multipliers(MatrixSize)
+        For Bucket = 1 To MatrixSize
+            ' Each parameter is scaled by the square root of its diagonal element, so the scaled
+            ' matrix has a diagonal of 1 before Gamma is added.
+            Multipliers(Bucket) = Math.Sqrt(CorrelationMatrix(Bucket, Bucket))
+            Coefficients(Bucket) = Vector(Bucket) / Multipliers(Bucket)
+        Next Bucket
+        For Bucket = 1 To MatrixSize
+            ' Gamma is added only to the diagonal of the scaled matrix.
+            Grid(Bucket, Bucket) = 1.0 + Gamma
+            For InnerIndex = 1 To Bucket - 1
+                CorrelationMatrix(Bucket, InnerIndex) = CorrelationMatrix(InnerIndex, Bucket)
+                Grid(InnerIndex, Bucket) = CorrelationMatrix(InnerIndex, Bucket) / (Multipliers(Bucket) * Multipliers(InnerIndex))
+                Grid(Bucket, InnerIndex) = Grid(InnerIndex, Bucket)
+            Next InnerIndex
+        Next Bucket
+
+
+#End Region
+
+#Region "Check whether correlation matrix of prediction errors is singular"
+
+        Call MatrixPrinter.InvertGaussJordan(Grid, MatrixSize, Damping, ReportSettings.Tolerance)
+        ' When Damping comes back below the tolerance, the scaled matrix is treated as singular
+        ' and no parameter is changed.
+        If Damping < ReportSettings.Tolerance Then
+            ErrorMessage = StringTable2.GetText(807746)
+            Exit Sub
+        End If
+#End Region
+
+#Region "Update states"
+#Region "Initialization"
+        ' ReDim clears Rates to zero, which the summation below relies on.
+        ReDim Rates(MatrixSize)
+#End Region
+
+        Call AppHelpers.Tick()
+
+        For Bucket = 1 To MatrixSize
+            For InnerIndex = 1 To MatrixSize
+                Rates(Bucket) = Rates(Bucket) + Grid(Bucket, InnerIndex) * Coefficients(InnerIndex)
+            Next InnerIndex
+            ' Dividing by the multiplier again undoes the scaling, so Rates holds the unscaled
+            ' correction for each parameter.
+            Rates(Bucket) = Rates(Bucket) / Multipliers(Bucket)
+            ' Each RecordIds entry encodes an array and an index as rank*1000+index, e.g. 2005
+            ' gives Rank 2 (Means) and index 5. Any rank other than 1 to 3 goes to
+            ' QuaternaryWeights.
+            Rank = Int(RecordIds(Bucket) / 1000)
+            LastIndex = RecordIds(Bucket) - Rank * 1000
+
+            Select Case Rank
+                Case 1
+                    Medians(LastIndex) = Medians(LastIndex) + Rates(Bucket)
+                Case 2
+                    Means(LastIndex) = Means(LastIndex) + Rates(Bucket)
+                Case 3
+                    Quantiles(LastIndex) = Quantiles(LastIndex) + Rates(Bucket)
+                Case Else
+                    QuaternaryWeights(LastIndex) = QuaternaryWeights(LastIndex) + Rates(Bucket)
+            End Select
+        Next Bucket
+#End Region
+
+
+    End Sub
+
+#End Region
+
+#Region "Determine derivatives of states and call integration routine"
+    Private Sub AccumulateJacobian()
+
+#Region "Memory Allocation for the Dynamic arrays"
+
+        ' One row per parameter, one column per observation; indices start at 1.
+        ReDim Table(MatrixSize, Flag)
+
+#End Region
+        For Bucket = 1 To MatrixSize
+            ' store the value in Moment which is 
+            '   about to be updated
+            Rank = Int(RecordIds(Bucket) / 1000)
+            LastIndex = RecordIds(Bucket) - Rank * 1000
+            Select Case Rank
+                Case 1
+                    Moment = Medians(LastIndex)
+
+                    ' Only this one parameter is shifted by ConvergenceStep, so the following pass
+                    ' measures its effect alone; it must be restored before the next one is
+                    ' shifted.
+                    Medians(LastIndex) = Medians(LastIndex) + ConvergenceStep
+
+                Case 2
+                    Moment = Means(LastIndex)
+                    Means(LastIndex) = Means(LastIndex) + ConvergenceStep
+                Case 3
+                    Moment = Quantiles(LastIndex)
+                    Quantiles(LastIndex) = Quantiles(LastIndex) + ConvergenceStep
+                Case Else
+                    Moment = QuaternaryWeights(LastIndex)
+                    QuaternaryWeights(LastIndex) = QuaternaryWeights(LastIndex) + ConvergenceStep
+
+            End Select
+
+
+            Call ArimaModule.ForwardBackwardPass(CurrentVector, Predictions, Lower, Medians, Means, Quantiles,
+                                                 QuaternaryWeights, ColumnFactor, Offset2, Cell,
+                                                Flag, BandWidth, PrimaryCount, Chunk, Gap, Lane, ResultValue)
+
+            Call AppHelpers.Tick()
+
+            If (ResultValue = -100) Then
+                Call HandleFailure()
+                Exit Sub
+            End If
+
+            ' restore the value which has already been updated
+            Select Case Rank
+                Case 1
+                    Medians(LastIndex) = Moment
+                Case 2
+                    Means(LastIndex) = Moment
+                Case 3
+                    Quantiles(LastIndex) = Moment
+                Case Else
+                    QuaternaryWeights(LastIndex) = Moment
+            End Select
+
+            For InnerIndex = 1 To Flag
+                ' Forward difference per observation, e.g. step 0.01, ScratchA 2.0, perturbed
+                ' CurrentVector 1.98 gives 2.0.
+                Table(Bucket, InnerIndex) = (ScratchA(InnerIndex) - CurrentVector(InnerIndex)) / ConvergenceStep
+            Next InnerIndex
+        Next Bucket
+
+
+#Region " Variable Initialization"
+
+        ' ReDim clears both accumulators to zero before the sums.
+        ReDim CorrelationMatrix(MatrixSize, MatrixSize)
+        ReDim Vector(MatrixSize)
+#End Region
+        For LastIndex = 1 To Flag
+            For Bucket = 1 To MatrixSize
+                Vector(Bucket) = Vector(Bucket) + Table(Bucket, LastIndex) * ScratchA(LastIndex)
+                ' Only the upper triangle is summed here; the loop below mirrors it.
+                For InnerIndex = Bucket To MatrixSize
+                    CorrelationMatrix(Bucket, InnerIndex) = CorrelationMatrix(Bucket, InnerIndex) + Table(Bucket, LastIndex) * Table(InnerIndex, LastIndex)
+                Next InnerIndex
+            Next Bucket
+        Next LastIndex
+        For Bucket = 1 To MatrixSize
+            For InnerIndex = 1 To Bucket - 1
+                CorrelationMatrix(Bucket, InnerIndex) = CorrelationMatrix(InnerIndex, Bucket)
+            Next InnerIndex
+        Next Bucket
+    End Sub
+    Private Sub RemoveContribution()
+        ' Subtracts the same Rates that SolveNormalEquations added, so it rolls back only while
+        ' Rates and RecordIds are unchanged since that update.
+        For Bucket = 1 To MatrixSize
+            Rank = Int(RecordIds(Bucket) / 1000)
+            LastIndex = RecordIds(Bucket) - Rank * 1000
+            Select Case Rank
+                Case 1
+                    Medians(LastIndex) = Medians(LastIndex) - Rates(Bucket)
+                Case 2
+                    Means(LastIndex) = Means(LastIndex) - Rates(Bucket)
+                Case 3
+                    Quantiles(LastIndex) = Quantiles(LastIndex) - Rates(Bucket)
+                Case Else
+                    QuaternaryWeights(LastIndex) = QuaternaryWeights(LastIndex) - Rates(Bucket)
+            End Select
+        Next
+    End Sub
+
+#End Region
+
+End Class
+End Namespace

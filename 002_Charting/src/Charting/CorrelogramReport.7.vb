@@ -1,0 +1,321 @@
+Imports System.Math
+Imports System.Drawing.Printing
+Imports Nevron.Chart
+Imports Nevron.Chart.WinForm
+Imports FarPoint.Win.Spread
+
+
+Imports FarPoint.Win.Spread.CellType
+Imports FarPoint.Win.Spread.Model
+Imports FarPoint.Win.Spread.Chart
+
+
+Namespace Charting
+Partial Friend NotInheritable Class CorrelogramReport
+
+#Region "  Block K  "
+    Private Sub InitializeLayout()
+        'Temp totals
+        Ordinal = Chunk + Lane
+        EndIndex = PrimaryCount + Gap
+
+        Dim RowFirst As Integer
+        Dim RowFinal As Integer
+        'Number of columns of data in table
+        ReportSettings.LayoutSettings.ReportStyle = 3 + _
+            Ordinal + _
+            EndIndex
+
+
+        'Sets the contents for the Heading
+        'First Header
+        With Document
+            .TitleRuler = Rulers(6)
+        End With
+
+        ReportPrinter.PrintReport(Document)
+
+        ReportPrinter.ApplyTabsToSelection(Rulers(1), Document)   'Formatting
+
+        ReportPrinter.SetPosition(Document, 1, 1)
+
+        'Titles - must at least have titles in the header - added title section always on
+        Document.FirstSectionTitle = 1
+
+        'Print Titles
+        ReportPrinter.WriteTitle(" TABLE OF CONTENTS", 0, Document)
+
+        RowFirst = 124 : RowFinal = 8
+        ReportPrinter.AddSection(RowFirst, RowFinal, RunLength, Sections)
+
+        'Second Header
+        ReportPrinter.SetPosition(Document, 0, 0)
+
+        ReportPrinter.ApplyTabsToSelection(Rulers(8), Document)
+
+        ReportPrinter.SetPosition(Document, 1, 1)
+
+        ReportPrinter.WriteCell(" N ", 0, " N ", 0, "", 0, "SI(M)¦English(E)", 0, "Rev.", 0, Document)
+        ReportPrinter.WriteCell(" No. ", 0, "Test Name or", 0, "Special", 0, "Table", 0, "Page", 0, Document)
+
+        'Return to defaults
+        ReportPrinter.SetPosition(Document, 0, 0)
+
+    End Sub
+
+
+#End Region
+
+#Region "  Block 1  "
+    Private Sub BuildLinePoints()
+        ' Ordinal and EndIndex are set there and bound both loops below, so the layout must run
+        ' first.
+        InitializeLayout()
+
+        For Bucket = 1 To EndIndex
+
+            If Bucket <= PrimaryCount Then
+                StartIndex = Bucket
+                SegmentCount = 1
+
+                Bias = Medians(Bucket)
+                Gain = DiagonalRoots(Bucket)
+
+                Comment = "Table X2.1-" & CStr(StartIndex) & " "
+
+            Else
+                ' Rows after PrimaryCount restart at 1 for Means, so Means needs at least Gap
+                ' entries.
+                StartIndex = Bucket - PrimaryCount
+                SegmentCount = ColumnFactor
+                Bias = Means(StartIndex)
+                Gain = DiagonalRoots(Bucket)
+
+                Comment = "Table X2.2-" & CStr(StartIndex) & " "
+            End If
+
+            If StartIndex > 0 Then
+                If Gain > 0 Then
+                    ' Worked example: Bias 0.36 and Gain 1 give Limit 0.36, square root 0.6, so
+                    ' Scale is 2 * (1 - 0.6) = 0.8.
+                    Limit = Bias / Gain
+                    Scale = 2 * (1 - MathHelper2.SquareRoot(Abs(Limit)))
+                Else
+                    Limit = 0
+                    Scale = 0
+                End If
+            End If
+            ReportPrinter.WriteCell(Comment, 0, Bias, CellWidth, Gain, CellWidth, FormatHelpers.FormatNumber(Limit, "e3"), CellWidth, FormatHelpers.FormatNumber(Scale, "F3"), CellWidth, Document)
+
+        Next
+
+        For Bucket = 1 To Ordinal
+
+            If Bucket <= Chunk Then
+                Mode = Bucket
+                Stage = 1
+
+                Ceiling = Quantiles(Bucket)
+                ' DiagonalRoots is read past the first EndIndex entries here, so it must hold at
+                ' least EndIndex + Ordinal values.
+                Ratio = DiagonalRoots(Bucket + EndIndex)
+
+                Caption = "Table X3.1-" & CStr(Mode) & " "
+
+            Else
+                Mode = Bucket - Chunk
+                Stage = ColumnFactor
+                Ceiling = QuaternaryWeights(Mode)
+                Ratio = DiagonalRoots(Bucket + EndIndex)
+
+                Caption = "Table X3.2-" & CStr(Mode) & " "
+            End If
+
+            If Ratio > 0 Then
+
+                Length = Ceiling / Ratio
+                Offset = 2 * (1 - MathHelper2.SquareRoot(Abs(Length)))
+
+            Else
+                Length = 0
+                Offset = 0
+            End If
+            ReportPrinter.WriteCell(Caption, 0, Ceiling, CellWidth, Ratio, CellWidth, FormatHelpers.FormatNumber(Length, "e3"), CellWidth, FormatHelpers.FormatNumber(Offset, "F3"), CellWidth, Document)
+
+        Next
+
+        ReportPrinter.Commit(Document)
+
+    End Sub
+#End Region
+
+#Region "  Block 3  "
+
+    Private Sub FillGroupTable()
+        'Assign values to AvgData's first column
+        Covariance(0, IterationIndex + 1) = Gamma
+        Covariance(1, IterationIndex + 1) = ResultValue
+
+        Index = 0
+        ' Index stops at 4, so at most four values fill rows 2 to 5 across all four loops. Once
+        ' full, each later loop exits on its first pass. With PrimaryCount 3 and Gap 2, three
+        ' medians and one mean are stored.
+        For Bucket = 1 To PrimaryCount
+            Index = Index + 1
+            If Index > 4 Then Exit For
+            Covariance(Index + 1, IterationIndex + 1) = Medians(Bucket)
+        Next
+
+        For Bucket = 1 To Gap
+            Index = Index + 1
+            If Index > 4 Then Exit For
+            Covariance(Index + 1, IterationIndex + 1) = Means(Bucket)
+        Next
+
+        For Bucket = 1 To Chunk
+            Index = Index + 1
+            If Index > 4 Then Exit For
+            Covariance(Index + 1, IterationIndex + 1) = Quantiles(Bucket)
+        Next
+
+        For Bucket = 1 To Lane
+            Index = Index + 1
+            If Index > 4 Then Exit For
+            Covariance(Index + 1, IterationIndex + 1) = QuaternaryWeights(Bucket)
+        Next
+
+    End Sub
+
+
+    Private Sub BuildLinePlot()
+
+        Dim LabelSub As ChartStructures.LabelSubstitutesType
+
+        Dim PlotData() As ChartStructures.LinePlotLineDataType
+        Dim i As Integer
+
+        Try
+            ' Indices 0 to 2 exist, but only 1 and 2 are filled.
+            ReDim PlotData(2)
+            For i = 1 To 2
+                PlotData(i).NumGroups = 1
+                ReDim PlotData(i).Groups(1)
+            Next
+
+            [Variant] = 24
+            Precision = 25
+
+            For LastIndex = 1 To SeriesLength
+                If UseLog = 0 Then
+                    Spacing = Samples(LastIndex)
+                Else
+                    ' A non-zero UseLog treats each sample as a base-10 exponent, so a sample of 2
+                    ' plots as 100.
+                    Spacing = 10 ^ (Samples(LastIndex))
+                End If
+                If Begin = 0 Then
+                    Thickness = Indices(LastIndex)
+                Else
+                    Thickness = RankValues(LastIndex)
+                End If
+                ' Values exactly equal to -1.7E+308 are skipped, so they never become plot points
+                ' and do not appear on either line.
+                If Spacing <> -1.7E+308 Then
+                    KMPlotHelpers.AddPoint(Thickness, Spacing, PlotData(1).Groups(1))
+                    KMPlotHelpers.AddPoint(Thickness, Spacing, PlotData(2).Groups(1))
+
+                End If
+            Next
+
+            ' This loop reads Weights, Cumulative and Spans2 up to Position2, so each needs that
+            ' many entries.
+            For InnerIndex = SeriesLength + 1 To Position2
+                If Weights(InnerIndex) <> -1.7E+308 Then
+                    If Begin = 0 Then
+                        Thickness = Indices(InnerIndex)
+                    Else
+                        Thickness = RankValues(InnerIndex)
+                    End If
+
+                    KMPlotHelpers.AddDataPoint(Thickness, Weights(InnerIndex), Cumulative(InnerIndex), Spans2(InnerIndex), -1, PlotData(1).Groups(1))
+
+                End If
+            Next
+
+            'Draw it!
+            LabelSub.Y = Header
+            LabelSub.X = "SSDI, 10%"
+            LabelSub.T = "Plot of " & LabelSub.Y
+
+            KMPlotHelpers.Render(KMPlotHelpers.PlotKind.DualGroupPlain, MathHelper.ScaleValue(SeriesLength, Position2), _
+                PlotData, LabelSub, _
+                [Variant], Precision, RowCount, Keys, Entries, Panel)
+
+        Catch ex As Exception
+            ErrorMessage = "Table X2.1 plot generation failed. "
+        End Try
+    End Sub
+
+
+    Private Sub BuildSummaryPlot()
+        Dim LabelSub As ChartStructures.LabelSubstitutesType
+
+        Dim PlotData() As ChartStructures.LinePlotLineDataType
+
+        Try
+            ReDim PlotData(1)
+            PlotData(1).NumGroups = 1
+            ReDim PlotData(1).Groups(1)
+
+            [Variant] = 28
+            Precision = 29
+
+            'Graph 2
+            For LastIndex = 1 To MaxLag
+                KMPlotHelpers.AddPoint(LastIndex, Correlations(LastIndex), PlotData(1).Groups(1))
+            Next
+
+            LabelSub.M = "Surface Texture"
+            LabelSub.T2 = LabelSub.M
+            LabelSub.Y = "Relative Total Surface Energy, kN/m"
+            LabelSub.T = LabelSub.Y & " vs. " & LabelSub.M
+            LabelSub.X = "Surface Texture"
+            KMPlotHelpers.Render(KMPlotHelpers.PlotKind.SingleGroupCentered, MaxLag, _
+                PlotData, LabelSub, _
+                [Variant], Precision, ColumnCount, Titles, Entries, Panel)
+
+
+        Catch ex As Exception
+            ErrorMessage = "Plot of TP105 Table 22 generation failed. "
+        End Try
+    End Sub
+
+
+    Private Sub WritePictureSection()
+        If RowCount > 0 Then   'If any pages exist
+            ReportPrinter.Commit(Document)
+
+            ' Only a Quota of exactly zero gives flag 0. Any other value, negative included, gives
+            ' 1.
+            If Quota = 0 Then
+                Document.PictureSizeFlag = 0
+            Else
+                Document.PictureSizeFlag = 1
+            End If
+
+            'Titles - must at least have titles in the header - added title section always on
+            Document.FirstSectionTitle = 1
+
+            ReportPrinter.WriteSections(RowCount, _labels(30), _
+                                30, _
+                                30, _
+                                7, Keys, RunLength, _
+                                _labels, Rulers, _
+                                Sections, Document)
+
+        End If
+    End Sub
+#End Region
+
+End Class
+End Namespace

@@ -1,0 +1,356 @@
+Option Strict Off
+Option Explicit On
+Imports VB = Microsoft.VisualBasic
+Namespace Charting
+
+	Partial Friend NotInheritable Class ExpressionParser
+
+		''' <summary>
+		''' Evaluates the formula for ParseMode 1 only. status is 0 on success, on an empty formula
+		''' and in quiet mode, and 1 on any failure. columnIndex appears only in the error text.
+		''' </summary>
+		Friend Sub LoadVariables(ByRef columnIndex As Integer, ByRef expression As String, ByVal firstRow As Integer, ByVal lastRow As Integer, ByRef status As Integer, ByVal quiet As Boolean, ByVal showErrors As Boolean)
+			Dim savedNames() As String
+			Dim showNotices, showExtraNotice As Boolean
+			Dim message As String
+			Try
+				ScanOffset = columnIndex
+				DefaultLabel = expression
+				IsReady = quiet
+				status = 0
+				SocketPort = 2000
+				ReDim ItemQueue(SocketPort)
+				ReDim ValueNames(SocketPort)
+				ReDim TagNames(SocketPort)
+				ReDim ColumnNames(SocketPort)
+				ReDim LookupTable(SocketPort)
+				ReDim SectionRecords(SocketPort)
+				RandomSource.Seed(0)
+				ReDim ObjectItems(0)
+				SocketTimeout = ReportSettings.SortColumnIndex
+				ReDim TaggedObjects(ReportSettings.SortColumnIndex)
+				ReDim IndexList(ReportSettings.SortColumnIndex)
+				_errorMessage = ""
+				If ReportSettings.ParseMode = 0 Then
+					FormulaHelpers.InitializeTables()
+				End If
+				If ReportSettings.ExportPending Then
+					ExportHelpers.FlushPending()
+				End If
+				If ReportSettings.ParseMode = 1 Then
+					FillCount = 0
+					WeightIndex = 0
+					' A 0 for firstRow or lastRow means "from row 1" or "to the last row". For
+					' example, rows 5 to 20 give FillLevel 16.
+					If firstRow = 0 Then
+						ThrottleCount = 1
+					Else
+						ThrottleCount = firstRow
+					End If
+					If lastRow = 0 Then
+						ThrottleWindow = ExportHelpers.GetRowCount()
+						FillLevel = ThrottleWindow
+					Else
+						ThrottleWindow = lastRow
+						FillLevel = ThrottleWindow - ThrottleCount + 1
+					End If
+					WeightIndex = ThrottleWindow
+					FormulaHelpers.ReplaceNamedRanges(DefaultLabel, _errorMessage)
+					If Len(_errorMessage) > 0 Then
+						GoTo Failed
+					End If
+					FormulaHelpers.SplitArgumentList(DefaultLabel, ThrottleLimit, KeyNames, FillCount, _errorMessage)
+					If Len(_errorMessage) > 0 Then
+						GoTo Failed
+					End If
+					DefaultLabel = FormatHelpers.ReplaceText(DefaultLabel, StringTable2.GetText(268984), StringTable2.GetText(37187))
+					DefaultLabel = FormatHelpers.ReplaceText(DefaultLabel, StringTable2.GetText(175684), StringTable2.GetText(36886))
+					DefaultLabel = FormatHelpers.ReplaceText(DefaultLabel, StringTable2.GetText(268981), StringTable2.GetText(37187))
+					DefaultLabel = FormatHelpers.ReplaceText(DefaultLabel, StringTable2.GetText(177008), StringTable2.GetText(36886))
+					' BackupPath keeps the user's casing. All later InStr checks run on the
+					' uppercased copy.
+					BackupPath = Trim(DefaultLabel)
+					DefaultLabel = UCase(Trim(DefaultLabel))
+					FormatHelpers.RemoveChars(DefaultLabel, StringTable2.GetText(50052))
+					' A formula that is empty after cleanup returns with status 0, writes nothing
+					' and shows no message.
+					If DefaultLabel = "" Then
+						Exit Sub
+					End If
+					FormulaHelpers.BuildValidationMessage(3, DefaultLabel, _errorMessage)
+					If _errorMessage <> "" Then
+						GoTo Failed
+					End If
+					TokenizeExpression()
+					If InStr(DefaultLabel, StringTable2.GetText(520613)) > 0 Or InStr(DefaultLabel, StringTable2.GetText(520618)) > 0 Then
+						_errorMessage = ReportSettings.Messages(528)
+						GoTo Failed
+					End If
+					' These special forms are evaluated by their own routines and end the call, so
+					' none of the checks below apply to them.
+					If InStr(DefaultLabel, StringTable2.GetText(268987)) > 0 Then
+						ApplyReplacements()
+						If Len(_errorMessage) > 0 Then
+							GoTo Failed
+						End If
+						Exit Sub
+					End If
+					If InStr(DefaultLabel, StringTable2.GetText(269002)) > 0 Then
+						ParseSelection()
+						If Len(_errorMessage) > 0 Then
+							GoTo Failed
+						End If
+						Exit Sub
+					End If
+					FormulaHelpers.BuildValidationMessage(1, DefaultLabel, _errorMessage)
+					If _errorMessage <> "" Then
+						GoTo Failed
+					End If
+					FormulaHelpers.BuildValidationMessage(2, DefaultLabel, _errorMessage)
+					If _errorMessage <> "" Then
+						GoTo Failed
+					End If
+					showNotices = False
+					showExtraNotice = False
+					' With no data file, both notice groups apply. A Standard or Compressed file
+					' gets only the first group.
+					If AppContext.ChartFormFactory.GetActiveForm().HasDataFile Then
+						Select Case AppContext.ChartFormFactory.GetActiveForm().DataFile.Type
+							Case ValueModule._FileList.Standard, ValueModule._FileList.Compressed
+								showNotices = True
+						End Select
+					Else
+						showExtraNotice = True
+						showNotices = True
+					End If
+					' Each notice is shown at most once, through its ReportSettings flag. In the
+					' first three branches, a match whose notice was already shown still stops the
+					' ElseIf chain, so later notices are not checked.
+					If showNotices Then
+						If InStr(DefaultLabel, StringTable2.GetText(520623)) > 0 Then
+							If Not ReportSettings.NoticeShown1 Then
+								MessageBox.Show(StringTable2.GetText(520642), StringTable2.GetText(520906), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+								ReportSettings.NoticeShown1 = True
+							End If
+						ElseIf InStr(DefaultLabel, StringTable2.GetText(520949)) > 0 Then
+							If Not ReportSettings.NoticeShown2 Then
+								MessageBox.Show(StringTable2.GetText(520970), StringTable2.GetText(520906), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+								ReportSettings.NoticeShown2 = True
+							End If
+						ElseIf InStr(DefaultLabel, StringTable2.GetText(521236)) > 0 Then
+							If Not ReportSettings.NoticeShown3 Then
+								MessageBox.Show(StringTable2.GetText(521251), StringTable2.GetText(520906), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+								ReportSettings.NoticeShown3 = True
+							End If
+						ElseIf InStr(DefaultLabel, StringTable2.GetText(521507)) > 0 AndAlso Not ReportSettings.NoticeShown4 Then
+							MessageBox.Show(StringTable2.GetText(521524), StringTable2.GetText(520906), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+							ReportSettings.NoticeShown4 = True
+						End If
+					End If
+					If showExtraNotice Then
+						If InStr(DefaultLabel, StringTable2.GetText(521782)) > 0 AndAlso Not ReportSettings.NoticeShown5 Then
+							MessageBox.Show(StringTable2.GetText(521797), StringTable2.GetText(520906), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+							ReportSettings.NoticeShown5 = True
+						End If
+					End If
+					' This form always covers every row and ignores firstRow and lastRow.
+					If InStr(DefaultLabel, StringTable2.GetText(521961)) > 0 Then
+						ThrottleCount = 1
+						ThrottleWindow = ExportHelpers.GetRowCount()
+						FillLevel = ThrottleWindow
+						WeightIndex = ThrottleWindow
+						ProcessAllRows()
+						If Len(_errorMessage) > 0 Then
+							GoTo Failed
+						End If
+						Exit Sub
+					End If
+					Normalize()
+					If _errorMessage <> "" Then
+						_errorMessage = StringTable2.GetText(521978) & _errorMessage
+						GoTo Failed
+					End If
+					' Quiet mode stops after validation and normalisation, so no rows are written
+					' and the grid stays unsuspended.
+					If IsReady Then
+						Exit Sub
+					End If
+					' Every later exit except the one below ends with ResumeLayout, either at the
+					' end or under Failed.
+					AppContext.ChartFormFactory.GetActiveForm().GetGrid().SuspendLayout()
+					GroupCount = 0
+					For _searchIndex = 1 To ReportSettings.VariableCount
+						If ReportSettings.Variables(_searchIndex).Kind = 1 Or ReportSettings.Variables(_searchIndex).Kind = 3 Then
+							OwnerName = StringTable2.GetText(521985) & ReportSettings.Variables(_searchIndex).Name
+							If InStr(DefaultLabel, OwnerName) <> 0 Then
+								GroupCount = 1
+							End If
+						End If
+					Next
+					' Any reference to a Kind 1 or 3 variable switches to whole-range evaluation.
+					If GroupCount = 1 Then
+						ThrottleCount = 1
+						ThrottleWindow = ExportHelpers.GetRowCount()
+						FillLevel = ThrottleWindow
+						WeightIndex = ThrottleWindow
+						ParseVariableSpec()
+						If Len(_errorMessage) > 0 Then
+							GoTo Failed
+						End If
+						Exit Sub
+					End If
+					ToPostfix()
+					If _errorMessage <> "" Then
+						GoTo Failed
+					End If
+					' Snapshot of the postfix tokens. It is copied back before each target, so
+					' every evaluation starts from the same token list.
+					ReDim savedNames(ReserveIndex)
+					For ReserveCount = 1 To ReserveIndex
+						savedNames(ReserveCount) = TagNames(ReserveCount)
+					Next
+					If ExportedLimit > 0 Then
+						ReDim ExtraValues(ExportedLimit)
+						For _searchIndex = 1 To ExportedLimit
+							ExtraValues(_searchIndex).VarNo = SortedOffsets(_searchIndex)
+							ExtraValues(_searchIndex).InternalType = BRAVATRO.Enums._InternalType.TextOrNumeric
+						Next
+					End If
+					' An empty row range is reported as an error instead of silently writing
+					' nothing.
+					If FillLevel = 0 Then
+						_errorMessage = ReportSettings.Messages(524)
+						GoTo Failed
+					End If
+					For TableIndex = ThrottleCount To ThrottleWindow
+						If ExportedLimit > 0 Then
+							ExportHelpers.ApplyRowValues(TableIndex, ExportedLimit, ExtraValues, TaggedObjects, TableCount)
+							If TableCount > 0 Then
+								For AlignmentPadding = 1 To ExportedLimit
+									If ExtraValues(AlignmentPadding).IsMissing Then
+										' -1.7E+308 is the missing-value marker used throughout
+										' this loop.
+										TaggedObjects(ExtraValues(AlignmentPadding).VarNo) = -1.7E+308
+									End If
+								Next
+							End If
+						End If
+						AlignmentPadding = 1
+						' This runs once per target variable. The lookup below is rebuilt from
+						' TaggedObjects each time, so a later target in the same row sees the
+						' values just computed for earlier ones.
+						Do While AlignmentPadding <= AlignmentBytes
+							StreamFlags = 0
+							For ReserveCount = 1 To StreamLength
+								' HeaderSize 0 means one column at HeaderOffset. Otherwise the
+								' range HeaderOffset to HeaderSize is flattened, so 3 to 5 adds
+								' three values.
+								If SectionRecords(ReserveCount).HeaderSize = 0 Then
+									StreamFlags = StreamFlags + 1
+									If TableIndex <= ThrottleWindow Then
+										LookupTable(StreamFlags) = TaggedObjects(SectionRecords(ReserveCount).HeaderOffset)
+									Else
+										LookupTable(StreamFlags) = -1.7E+308
+									End If
+								Else
+									For _searchIndex = SectionRecords(ReserveCount).HeaderOffset To SectionRecords(ReserveCount).HeaderSize
+										StreamFlags = StreamFlags + 1
+										If TableIndex <= ThrottleWindow Then
+											LookupTable(StreamFlags) = TaggedObjects(_searchIndex)
+										Else
+											LookupTable(StreamFlags) = -1.7E+308
+										End If
+									Next
+								End If
+							Next
+							For ReserveCount = 1 To ReserveIndex
+								TagNames(ReserveCount) = savedNames(ReserveCount)
+							Next
+							StreamPosition = 1
+							ByteCount = 0
+							ReserveCount = 1
+							' Postfix evaluation. Variable tokens take LookupTable entries
+							' strictly in order through ByteCount, so the token order must match
+							' the order in which the table was filled.
+							Do While ReserveCount <= ReserveIndex
+								MimeType = TagNames(ReserveCount)
+								EncodingName = FormulaHelpers.ClassifyOperator(MimeType)
+								Select Case EncodingName
+									Case StringTable2.GetText(513502)
+										ItemQueue(StreamPosition) = MathHelper.ParseIntegerPart(MimeType)
+										StreamPosition = StreamPosition + 1
+									Case StringTable2.GetText(413396)
+										' Characters 2 to 4 of the token give the KeyNames index.
+										ItemQueue(StreamPosition) = KeyNames(CInt(MathHelper.ParseIntegerPart(Mid(MimeType, 2, 3))))
+										StreamPosition = StreamPosition + 1
+									Case StringTable2.GetText(413405)
+										ContentType = MimeType
+										ChecksumSeed = 0
+										Checksum = InStr(ContentType, StringTable2.GetText(318739))
+										If Checksum > 0 Then
+											FormulaHelpers.ParseIntervalBounds(ContentType, SocketTimeout, Checksum, ChecksumSeed, HeaderOffset, HeaderSize, StatusFlags, StatusCode, _errorMessage)
+											If _errorMessage > "" Then
+												GoTo Failed
+											End If
+											For _searchIndex = HeaderOffset To HeaderSize
+												ByteCount = ByteCount + 1
+												ItemQueue(StreamPosition) = LookupTable(ByteCount)
+												StreamPosition = StreamPosition + 1
+											Next
+										Else
+											ByteCount = ByteCount + 1
+											ItemQueue(StreamPosition) = LookupTable(ByteCount)
+											StreamPosition = StreamPosition + 1
+										End If
+									Case StringTable2.GetText(498253)
+										EvaluateFunction()
+										If Len(_errorMessage) > 0 Then
+											GoTo Failed
+										End If
+								End Select
+								ReserveCount = ReserveCount + 1
+							Loop
+							' The last value pushed is the result of the whole expression.
+							TaggedObjects(SecondaryValues(AlignmentPadding).VarNo) = ItemQueue(StreamPosition - 1)
+							AlignmentPadding = AlignmentPadding + 1
+						Loop
+						' The row is stored only after every target has been computed.
+						ExportHelpers.StoreRow((TableIndex), AlignmentBytes, SecondaryValues, TaggedObjects)
+						' Progress is reported every 1000 rows.
+						If TableIndex Mod 1000 = 0 Then
+							ExportHelpers.ShowStatus(StringTable2.GetText(521988) & SecondaryValues(1).VarNo & StringTable2.GetText(280973) & TableIndex, False, True)
+						End If
+					Next
+				End If
+				AppContext.ChartFormFactory.GetActiveForm().GetGrid().ResumeLayout()
+				ExportHelpers.ShowStatus("", False, True)
+			Catch ex As Exception
+				' Any exception is replaced by one generic message, and its details are not kept.
+				_errorMessage = StringTable2.GetText(522057)
+				GoTo Failed
+			End Try
+			Exit Sub
+' status becomes 1 even when showErrors is False, so callers must check it.
+Failed:
+			AppContext.ChartFormFactory.GetActiveForm().GetGrid().ResumeLayout()
+			Cursor.Current = Cursors.Default
+			If showErrors Then
+				' The column label is cut to 20 characters before formatting.
+				message = StringTable2.GetText(266178) & FormatHelpers.FormatLabel(AppHelpers.Truncate(ReportSettings.ColumnLabels(ScanOffset), 20), False) & StringTable2.GetText(522251) & ScanOffset & StringTable2.GetText(522270)
+				message &= StringTable2.GetText(522291)
+				message &= StringTable2.GetText(269700)
+				message = message & StringTable2.GetText(522370) & expression & StringTable2.GetText(278581)
+				message = message & StringTable2.GetText(517716) & _errorMessage & StringTable2.GetText(278581)
+				message &= StringTable2.GetText(522393)
+				message &= StringTable2.GetText(522504)
+				message &= StringTable2.GetText(518242)
+				MessageBox.Show(message, StringTable2.GetText(263920), MessageBoxButtons.OK, MessageBoxIcon.Hand)
+				If Not AppContext.ChartFormFactory.GetActiveForm().VarInfoShowingFlag Then
+					AppContext.ChartFormFactory.GetActiveForm().ShowVariableInfo()
+				End If
+			End If
+			status = 1
+		End Sub
+
+	End Class
+End Namespace

@@ -1,0 +1,303 @@
+Namespace Charting
+
+    Partial Friend NotInheritable Class ExpressionParser
+
+#Region "Other Procedures"
+
+        ''' <summary>
+        ''' Parses one stored line held in FooterText into PrimaryRecords(ColumnCount). Failures are
+        ''' reported only through _errorMessage, so callers must check it after the call.
+        ''' </summary>
+        Private Sub ParseItem()
+            ' This procedure extracts the information we need from the field.
+            FooterText = Trim(Mid(FooterText, 2, Len(FooterText) - 2))
+
+            If InStr(FooterText, StringTable2.GetText(36886)) > 0 Then
+                _errorMessage = ReportSettings.Messages(515)
+                Exit Sub
+            End If
+
+            If InStr(FooterText, StringTable2.GetText(37187)) > 0 Then
+                _errorMessage = ReportSettings.Messages(516)
+                Exit Sub
+            End If
+
+            OffsetX = InStr(FooterText, StringTable2.GetText(180058))
+            ' A separator that is missing (0) or in the first position (1) leaves nothing on the
+            ' left-hand side.
+            If OffsetX <= 1 Then
+                _errorMessage = ReportSettings.Messages(517) & FooterText
+                Exit Sub
+            End If
+            ' Everything after the character at OffsetX becomes the right-hand side.
+            TargetPath = Trim(Right(FooterText, Len(FooterText) - OffsetX))
+
+            'Act depending on what type of data or command is on the right-hand side.
+            If TargetPath = StringTable2.GetText(172067) Then
+
+                PrimaryRecords(ColumnCount).TermType = 3
+
+            Else
+                If Left(TargetPath, 1) <> StringTable2.GetText(498776) Then 'Else, check if it is the name of a column
+                    ' The uppercased text must equal a stored name to match. On a match it is
+                    ' rewritten to the column-marker form, so the column branch below handles both
+                    ' spellings.
+                    SourcePath = UCase(TargetPath)
+                    If SourcePath = StringTable2.GetText(185264) Then
+                        TargetPath = StringTable2.GetText(172067)
+                    Else
+                        For _searchIndex = 1 To SocketTimeout
+                            If ReportSettings.VarNames(_searchIndex) = SourcePath Then
+                                TargetPath = StringTable2.GetText(498776) & Format(_searchIndex)
+                                Exit For
+                            End If
+                        Next _searchIndex
+                    End If
+                End If
+
+                If TargetPath = StringTable2.GetText(172067) Then
+                    PrimaryRecords(ColumnCount).TermType = 3
+                ElseIf Left(TargetPath, 1) = StringTable2.GetText(498776) Then
+                    'This is a column, so get the column number.
+                    StartIndex = Len(TargetPath)
+                    If StartIndex < 2 Then
+                        _errorMessage = ReportSettings.Messages(518)
+                        Exit Sub
+                    End If
+                    Longitude = MathHelper.ParseIntegerPart(Right(TargetPath, StartIndex - 1))
+                    ' Column numbers are valid only from 1 to SocketTimeout.
+                    If Longitude < 1 Or Longitude > SocketTimeout Then
+                        _errorMessage = ReportSettings.Messages(519) & StringTable2.GetText(50052) & TargetPath
+                        Exit Sub
+                    End If
+                    PrimaryRecords(ColumnCount).Value = Longitude
+                    PrimaryRecords(ColumnCount).TermType = 2
+                    ' Every column reference adds an entry to ExtraValues starting at index 1, so
+                    ' element 0 stays unused.
+                    RowCount += 1
+                    ReDim Preserve ExtraValues(RowCount)
+                    ExtraValues(RowCount).VarNo = CInt(Longitude)
+                    ExtraValues(RowCount).InternalType = BRAVATRO.Enums._InternalType.Text
+                ElseIf Left(TargetPath, 1) = StringTable2.GetText(175864) Then
+                    ' Takes the marker plus three digits. The digits are the KeyNames index, so a
+                    ' three-digit value of 007 reads KeyNames(7).
+                    If Len(TargetPath) <> 4 Then
+                        _errorMessage = ReportSettings.Messages(520) & StringTable2.GetText(50052) & TargetPath
+                        Exit Sub
+                    End If
+                    PrimaryRecords(ColumnCount).Value = KeyNames(CInt(MathHelper.ParseIntegerPart(Mid(TargetPath, 2, 3))))
+                    ' An empty key name gets the same TermType (3) as the first comparison above.
+                    If PrimaryRecords(ColumnCount).Value = "" Then
+                        PrimaryRecords(ColumnCount).TermType = 3
+
+                    Else
+                        PrimaryRecords(ColumnCount).TermType = 1
+                    End If
+                    'This is numeric
+                ElseIf InStr(StringTable2.GetText(523403) & ReportSettings.Separator & StringTable2.GetText(523408), Left(Trim(TargetPath), 1)) > 0 Then
+                    PrimaryRecords(ColumnCount).Value = MathHelper.ReadDouble(TargetPath)
+                    PrimaryRecords(ColumnCount).TermType = 0
+                    'We assume the rest is in error.
+                ElseIf Len(TargetPath) <= 1 Then 'Error
+                    _errorMessage = ReportSettings.Messages(520) & StringTable2.GetText(50052) & TargetPath
+                    Exit Sub
+
+                End If
+            End If
+
+            'Now we will see if there are possible operations
+            LabelText = Trim(Left(FooterText, OffsetX - 1))
+
+            If UCase(LabelText) = StringTable2.GetText(523429) Then
+                PrimaryRecords(ColumnCount).Operation = 1
+                PrimaryRecords(ColumnCount).TermOp(1) = 2
+            ElseIf UCase(LabelText) = StringTable2.GetText(185264) Then
+                PrimaryRecords(ColumnCount).Operation = 1
+                PrimaryRecords(ColumnCount).TermOp(1) = 3
+            Else
+                ' Only the first occurrence is used, so in "a-b-c" the left term is "a" and the
+                ' right term is "b-c".
+                MaxItems = InStr(LabelText, StringTable2.GetText(318739))
+                If MaxItems = 1 And Len(LabelText) = 1 Then
+                    _errorMessage = ReportSettings.Messages(520)
+                    Exit Sub
+                ElseIf MaxItems > 0 And MaxItems <> 1 And MaxItems <> Len(LabelText) Then 'we have formula!
+                    PrimaryRecords(ColumnCount).Operation = 2
+                    TitleText = Trim(Left(LabelText, MaxItems - 1))
+                    RetryLimit = 1
+                    ParseSegment()
+                    If Len(_errorMessage) > 0 Then Exit Sub
+                    TitleText = Trim(Right(LabelText, Len(LabelText) - MaxItems))
+                    RetryLimit = 2
+                    ParseSegment()
+                    If Len(_errorMessage) > 0 Then Exit Sub
+                Else
+                    PrimaryRecords(ColumnCount).Operation = 1
+                    ' With no operator, the whole text is the single term.
+                    If MaxItems = 0 Then
+                        TitleText = Trim(LabelText)
+                        RetryLimit = 1
+                        ParseSegment()
+                        If Len(_errorMessage) > 0 Then Exit Sub
+                    ElseIf MaxItems = 1 Then
+                        TitleText = Right(LabelText, Len(LabelText) - 1)
+                        RetryLimit = 1
+                        ParseSegment()
+                        If Len(_errorMessage) > 0 Then Exit Sub
+                        ' A leading operator gives 4 for a numeric term (TermOp 0) and 6
+                        ' otherwise.
+                        If PrimaryRecords(ColumnCount).TermOp(1) = 0 Then
+                            PrimaryRecords(ColumnCount).TermOp(1) = 4
+                        Else
+                            PrimaryRecords(ColumnCount).TermOp(1) = 6
+                        End If
+                    Else
+                        ' This branch is reached only when the operator is the last character. It
+                        ' gives 5 for a numeric term and 7 otherwise.
+                        TitleText = Left(LabelText, Len(LabelText) - 1)
+                        RetryLimit = 1
+                        ParseSegment()
+                        If Len(_errorMessage) > 0 Then Exit Sub
+                        If PrimaryRecords(ColumnCount).TermOp(1) = 0 Then
+                            PrimaryRecords(ColumnCount).TermOp(1) = 5
+                        Else
+                            PrimaryRecords(ColumnCount).TermOp(1) = 7
+                        End If
+                    End If
+                End If
+            End If
+
+        End Sub
+
+        ''' <summary>
+        ''' Parses TitleText into term slot RetryLimit (1 or 2). Callers must set both fields before
+        ''' the call.
+        ''' </summary>
+        Private Sub ParseSegment()
+            If Left(TitleText, 1) = StringTable2.GetText(175864) Then
+                If Len(TitleText) <> 4 Then
+                    _errorMessage = ReportSettings.Messages(522)
+                    Exit Sub
+                End If
+                PrimaryRecords(ColumnCount).Terms(RetryLimit) = KeyNames(CInt(MathHelper.ParseIntegerPart(Mid(TitleText, 2, 3))))
+                PrimaryRecords(ColumnCount).TermOp(RetryLimit) = 1
+            ElseIf InStr(StringTable2.GetText(523403) & ReportSettings.Separator & StringTable2.GetText(523408), Left(Trim(TitleText), 1)) > 0 Then
+                PrimaryRecords(ColumnCount).TermOp(RetryLimit) = 0
+                PrimaryRecords(ColumnCount).Terms(RetryLimit) = MathHelper.ReadDouble(TitleText)
+            Else
+                ' Empty text is accepted as an empty non-numeric term. Any other unrecognised text
+                ' is an error.
+                If Len(TitleText) > 0 Then
+                    _errorMessage = ReportSettings.Messages(520) & StringTable2.GetText(50052) & TitleText
+                    Exit Sub
+                End If
+                PrimaryRecords(ColumnCount).TermOp(RetryLimit) = 1
+                PrimaryRecords(ColumnCount).Terms(RetryLimit) = ""
+            End If
+        End Sub
+
+        Public Sub ExtractValues(ByRef targetColumn As Integer, ByRef expression As String, ByRef errorText As String)
+            ' A zero target column returns without touching errorText.
+            If targetColumn = 0 Then
+                Exit Sub
+            End If
+            If Len(expression) <= 9 Then
+                errorText = StringTable2.GetText(523438)
+                Exit Sub
+            End If
+            Dim kind As ValueModule.DataKind
+            ' Strips the last character and then the first eight. A 12-character expression leaves
+            ' characters 9 to 11.
+            Dim inner As String = Left(expression, Len(expression) - 1)
+            inner = Right(inner, Len(inner) - 8)
+            Dim count As Integer
+            Dim lastRow As Integer
+            Dim outputRows As Integer
+            Dim rank As Integer
+            Dim sourceColumn As Integer
+            Dim values() As Object
+            Dim info As ValueModule.ValueType
+            Dim cellValue As Object
+            Dim i As Integer
+            Dim j As Integer
+            Dim k As Integer
+            sourceColumn = ParserHelpers.ParseColumnReference(0, inner)
+            If sourceColumn <= 0 Then
+                errorText = StringTable2.GetText(523501)
+                Exit Sub
+            End If
+            ' In this mode only the source column is recorded in SortedOffsets(1), and nothing is
+            ' written to cells.
+            If IsReady Then
+                ExportedLimit = 1
+                ReDim SortedOffsets(ExportedLimit)
+                SortedOffsets(1) = sourceColumn
+                Exit Sub
+            End If
+            WeightIndex = ExportHelpers.GetRowLimit()
+            lastRow = ExportHelpers.FindLastFilledRow(sourceColumn, WeightIndex)
+            If lastRow <= 0 Then
+                Exit Sub
+            End If
+            outputRows = ExportHelpers.FindLastFilledRow(targetColumn, WeightIndex)
+            ' FillLevel must be at least the number of non-missing values up to lastRow, or
+            ' values(count) goes out of range.
+            ReDim values(FillLevel)
+            kind = ExportHelpers.GetDataKind(sourceColumn)
+            info.VarNo = sourceColumn
+            Select Case kind
+                Case ValueModule.DataKind.Ascending2
+                    info.InternalType = BRAVATRO.Enums._InternalType.TextOrNumeric
+                Case ValueModule.DataKind.Text2
+                    info.InternalType = BRAVATRO.Enums._InternalType.Text
+                Case ValueModule.DataKind.Date2
+                    info.InternalType = BRAVATRO.Enums._InternalType.[Date]
+            End Select
+            For i = 1 To lastRow
+                cellValue = ExportHelpers.GetRowValue(i, info)
+                ' Rows flagged as missing are skipped, so count can be smaller than lastRow.
+                If Not info.IsMissing Then
+                    count += 1
+                    values(count) = cellValue
+                End If
+            Next i
+            ReDim Preserve values(count)
+            RankUtilities.SortValues(kind, count, values)
+            ' Clears the target column's old rows first, so leftover values do not remain below a
+            ' shorter new list.
+            For j = 1 To outputRows
+                ExportHelpers.SetCellValue("", j, targetColumn)
+            Next j
+            For k = 1 To count
+                If values(k) IsNot Nothing Then
+                    ' values(0) is never filled, so CStr gives "" for it. A first value whose text
+                    ' is "" is therefore skipped. Duplicates are removed only when adjacent, which
+                    ' depends on the sort, and they are compared as text. For example, sorted 2,
+                    ' 2, 5 writes 2 to row 1 and 5 to row 2.
+                    If CStr(values(k)) <> CStr(values(k - 1)) Then
+                        rank += 1
+                        ExportHelpers.SetCellValue(values(k), rank, targetColumn)
+                    End If
+                End If
+            Next k
+            ReDim values(0)
+        End Sub
+
+        Private Sub ApplyReplacements()
+            Dim i As Integer
+            ' Replaces each marker plus formatted index with the literal form of KeyNames(i), in
+            ' ascending order of i, before the expression is evaluated.
+            For i = 1 To ThrottleLimit
+                DefaultLabel = Replace(DefaultLabel, StringTable2.GetText(175864) & Format(i, StringTable2.GetText(505297)), FormatHelpers.FormatLiteral(KeyNames(i), False))
+            Next i
+            EvaluateExpression(ScanOffset, DefaultLabel, _errorMessage)
+            If Len(_errorMessage) > 0 Then
+                Exit Sub
+            End If
+        End Sub
+
+#End Region
+
+    End Class
+
+End Namespace

@@ -1,0 +1,799 @@
+Option Strict Off
+Option Explicit On
+Namespace Charting
+
+    Partial Friend NotInheritable Class ReportBuilder13
+
+        ''' <summary>
+        ''' Builds per-subgroup means, ranges and sds, pools them per segment, derives sigma
+        ''' estimates from d2 and c4, then computes control limits and capability. On an empty span
+        ''' or no usable data, it sets _titleText and returns early.
+        ''' </summary>
+        Private Sub CalculateXbarChart()
+            '------------------------------------------------------------------------
+            '    This procedure gets summary statistics from the raw data.
+            '------------------------------------------------------------------------
+
+            Dim rowid As Integer
+            Dim oldcalcrow As Integer
+            Dim obsno As Integer
+            Dim i As Integer
+
+            ' The working span is the union of the calculation rows and the charted rows, after
+            ' both are clamped to RowStop.
+            ClampRows(_chartParams.RowStop, _chartParams.CalcRows)
+            ClampRows(_chartParams.RowStop, _chartParams.ChartRows)
+            _chartParams.First = _chartParams.CalcRows.First
+            _chartParams.Last = _chartParams.CalcRows.Last
+            If _chartParams.ChartRows.Last > _chartParams.Last Then _chartParams.Last = _chartParams.ChartRows.Last
+            If _chartParams.ChartRows.First < _chartParams.First Then _chartParams.First = _chartParams.ChartRows.First
+
+            ' An empty or single-row span has nothing to chart, so only the title message is set.
+            If _chartParams.Last <= _chartParams.First Then
+                _titleText = _columnLabels(116)
+                Exit Sub
+            End If
+
+            ' For subgroup input, subgroup sizes and chart rows are built first, and each
+            ' subgroup's columns become the variables.
+            If _chartParams.InputType = 0 Then
+                ComputeSubgroupSizes()
+                BuildChartRows()
+                _chartParams.NumVars = _chartParams.SubgroupSize
+            End If
+
+            ' Per-segment arrays are indexed from 1. Column 0 of the two-dimensional arrays holds
+            ' fixed or standard values, and columns 1 to 3 hold the estimates computed here.
+            _minorTickCount = _chartParams.CalcRows.NumSegments
+            ReDim _zValues(_minorTickCount)
+            ReDim _xValues(_minorTickCount)
+            ReDim _yValues(_minorTickCount)
+            ReDim _cellCodes(_minorTickCount)
+            ReDim _vectorValues(_minorTickCount)
+            ReDim _controlFactorMatrix(_minorTickCount, 3)
+            ReDim _matrixB(_minorTickCount, 3)
+            ReDim _matrixC(_minorTickCount, 3)
+            ReDim _weights(_minorTickCount)
+            ReDim _covariance(_minorTickCount, 3)
+            ReDim _transitionMatrix(_minorTickCount, 3)
+            ReDim _designMatrix(_minorTickCount, 3)
+            ReDim _rangeValues(_minorTickCount, 3)
+            ReDim _residualGrid(_minorTickCount, 3)
+            ReDim _knotVector(_minorTickCount)
+            ReDim _xCoords(_minorTickCount)
+            ReDim _yCoords(_minorTickCount)
+            If _passMode = 1 Then
+                ReDim _smoothedGrid(_minorTickCount, 3)
+                ReDim _pairMatrix(_minorTickCount, 3)
+            End If
+            ReDim _pointSizes(_minorTickCount)
+            ReDim _zCoords(_minorTickCount)
+            ReDim _meanTable(_minorTickCount, 3)
+            ReDim _quadMatrix(_minorTickCount, 3)
+            ReDim _symbolIndices(_minorTickCount)
+            ReDim _groupSizes(_minorTickCount)
+            ReDim _kernelWeights(_chartParams.NumVars)
+            ReDim _sortKeys(_minorTickCount)
+            ReDim _sortOrders(_minorTickCount)
+            ReDim _chartParams.mincount(_minorTickCount)
+            ReDim _chartParams.XCenter(_minorTickCount)
+            ReDim _chartParams.XSigma(_minorTickCount)
+            ReDim _chartParams.arbar(_minorTickCount)
+            ReDim _chartParams.axbar(_minorTickCount)
+            ReDim _chartParams.brbar(_minorTickCount)
+            ReDim _chartParams.bxbar(_minorTickCount)
+            ReDim _chartParams.rcenter(_minorTickCount)
+            ReDim _chartParams.rsigma(_minorTickCount)
+            ReDim _chartParams.Mean(_minorTickCount)
+            ReDim _chartParams.Sigma(_minorTickCount)
+            ReDim _chartParams.capcount(_minorTickCount)
+            ReDim _chartParams.cl3Lower(_minorTickCount)
+            ReDim _chartParams.cl3upper(_minorTickCount)
+            ReDim _chartParams.cl4lower(_minorTickCount)
+            ReDim _chartParams.cl4upper(_minorTickCount)
+            ReDim _chartParams.PrcntUs(_minorTickCount)
+            ReDim _chartParams.PrcntLs(_minorTickCount)
+            ReDim _chartParams.bin(_minorTickCount, 7)
+            ReDim _chartParams.bincount(_minorTickCount, 7)
+            ReDim _chartParams.cpk1(_minorTickCount)
+            ReDim _chartParams.cpk2(_minorTickCount)
+            ReDim _chartParams.cpk(_minorTickCount)
+            ReDim _chartParams.CpValues(_minorTickCount)
+            ReDim _chartParams.ztarget(_minorTickCount)
+            ReDim _chartParams.zlower(_minorTickCount)
+            ReDim _chartParams.zupper(_minorTickCount)
+            ReDim _chartParams.cpLower(_minorTickCount)
+            ReDim _chartParams.cpUpper(_minorTickCount)
+            ReDim _chartParams.cpkLower(_minorTickCount)
+            ReDim _chartParams.cpkUpper(_minorTickCount)
+            ReDim _chartParams.Freq(_minorTickCount, 10)
+            ReDim _chartParams.xbarLow(_minorTickCount)
+            ReDim _chartParams.xbarUp(_minorTickCount)
+            ReDim _chartParams.sbarLow(_minorTickCount)
+            ReDim _chartParams.sbarUp(_minorTickCount)
+            ReDim _chartParams.rbarLow(_minorTickCount)
+            ReDim _chartParams.rbarUp(_minorTickCount)
+            ReDim _chartParams.Count(_minorTickCount)
+            ReDim _pointGroups(_minorTickCount)
+            ReDim _rowOrder(_minorTickCount)
+            ReDim _columnOrder(_minorTickCount)
+
+            _dataEnd = 1000
+            _dropIndex = 0
+            ReDim _cumulative(_dataEnd)
+
+            ' Minimum trackers start at +1.7E+308 and maximum trackers at -1.7E+308, so the first
+            ' TrackMinMax call replaces both. -1.7E+308 also serves below as the "no value"
+            ' marker.
+            _weight = 1.7E+308
+            _sigmaY = -1.7E+308
+            _factorF = _weight
+            _factorE = _sigmaY
+            _omega = 1.7E+308
+            _psi = -1.7E+308
+
+            For _segmentNumber = 1 To _minorTickCount
+                ' Each segment's minimum subgroup size starts at the full variable count, so any
+                ' smaller subgroup lowers it.
+                _chartParams.mincount(_segmentNumber) = _chartParams.NumVars
+            Next
+
+            _chartParams.MaxCount = 0
+            _variance = -1.7E+308
+            _residual = 1.7E+308
+
+            RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _columnLabels(34))
+
+            If _chartParams.InputType = 0 Then
+
+                ReDim _pendingValues(_chartParams.SubgroupSize)
+                _chartParams.obscount = 0
+                ReDim _bars(_groupCount2)
+                ReDim _commandNames(_groupCount2)
+                ReDim _optionNames(_groupCount2)
+
+                For rowid = 1 To _groupCount2
+                    ReDim _flags(_chartParams.SubgroupSize)
+
+                    ' Every 1000 rows, the UI is ticked and progress is written to the notes box.
+                    If (rowid Mod 1000 = 0) Then
+                        AppHelpers.Tick()
+                        RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _statusText & StringTable2.GetText(279486) & rowid)
+                    End If
+                    ExportHelpers.CollectMissingFlags(rowid, _chartParams.SubgroupSize, _gridValues, _flags, _pendingValues, _tableIndex)
+                    ' When a label column exists, a missing label is removed from the missing
+                    ' count so that it never counts as a missing measurement.
+                    If _tableIndex <> 0 Then
+                        If _chartParams.LabelVar > 0 Then
+                            If _valueItems(_focusIndex).IsMissing Then _tableIndex = _tableIndex - 1
+                        End If
+                    End If
+
+                    ' Subgroups with every value missing are skipped entirely. They get no bar,
+                    ' label or segment totals, and obscount does not advance.
+                    If _tableIndex >= _chartParams.SubgroupSize Then
+                        '  Do Nothing
+                    Else
+
+                        _chartParams.obscount = _chartParams.obscount + 1
+
+                        _observationIndex = _chartParams.obscount
+                        _bars(_chartParams.obscount).Row = rowid
+                        _bars(_chartParams.obscount).Segment = -1
+                        ' Segments are scanned in order and a later match overwrites an earlier
+                        ' one, so the last segment whose first row is at or before this row wins.
+                        ' The result is that segment number if the row falls inside it, its
+                        ' negative if the row lies past its end, and -1 if the row precedes every
+                        ' segment. Every per-segment total below is guarded by a positive segment
+                        ' number.
+                        For _fontSize = 1 To _chartParams.CalcRows.NumSegments
+                            If _chartParams.CalcRows.rFirst(_fontSize) <= rowid Then
+                                If rowid <= _chartParams.CalcRows.RLast(_fontSize) Then
+                                    _bars(_chartParams.obscount).Segment = _fontSize
+                                Else
+                                    _bars(_chartParams.obscount).Segment = 0 - _fontSize
+                                End If
+                            End If
+                        Next
+
+                        _segmentNumber = _bars(_chartParams.obscount).Segment
+                        _bars(_chartParams.obscount).Missing = _tableIndex
+
+                        If _chartParams.LabelVar > 0 Then
+                            ' In subgroup input, the label column sits right after the
+                            ' SubgroupSize measurement columns and the point label one column
+                            ' further on. A blank label falls back to the row number.
+                            _outputPath = CStr(_gridValues(rowid, _chartParams.SubgroupSize + 1))
+
+                            If _outputPath > "" Then
+                                _commandNames(_chartParams.obscount) = _outputPath
+                            Else
+                                _commandNames(_chartParams.obscount) = Format(rowid, "")
+                            End If
+                        Else
+                            _commandNames(_chartParams.obscount) = Format(rowid, "")
+                        End If
+
+                        If _chartParams.PointLabelVar > 0 Then
+                            _outputPath = CStr(_gridValues(rowid, _chartParams.SubgroupSize + 2))
+
+                            If _outputPath > "" Then
+                                _optionNames(_chartParams.obscount) = _outputPath
+                            Else
+                                _optionNames(_chartParams.obscount) = ""
+                            End If
+                        Else
+                            _optionNames(_chartParams.obscount) = ""
+                        End If
+
+                        _columnCount = 0
+                        _factorD = 0
+                        _skewValue = 1.7E+308
+                        _biasValue = -1.7E+308
+                        ' RawData is sized for every variable, then trimmed at 221 to the count
+                        ' actually present, so RawData(1 To NumRawData) holds only real values.
+                        ReDim Preserve _bars(_observationIndex).RawData(_chartParams.NumVars)
+
+                        For _fontSize = 1 To _chartParams.NumVars
+                            If Not _flags(_fontSize) Then
+                                _factorA = CDbl(_pendingValues(_fontSize))
+                                _kernelWeights(_fontSize) = _factorA
+                                MathHelper.TrackMinMax(_factorA, _residual, _variance)
+                                MathHelper.TrackMinMax(_factorA, _skewValue, _biasValue)
+                                _factorD = _factorD + _kernelWeights(_fontSize)
+                                _columnCount = _columnCount + 1
+                                _bars(_observationIndex).RawData(_columnCount) = _factorA
+                            End If
+                        Next
+
+                        _bars(_observationIndex).NumRawData = _columnCount
+                        ReDim Preserve _bars(_observationIndex).RawData(_columnCount)
+                        ' The range is the largest present value minus the smallest.
+                        _bars(_observationIndex).Range = _biasValue - _skewValue
+
+                        If _segmentNumber > 0 Then
+                            _chartParams.Count(_segmentNumber) += 1
+                            ' Per-segment totals: subgroup count, value count, sum of values and
+                            ' sum of ranges. Rows outside a segment are left out.
+                            _cellCodes(_segmentNumber) += _columnCount
+                            _meanTable(_segmentNumber, 1) += _factorD
+                            _vectorValues(_segmentNumber) += _bars(_observationIndex).Range
+                        End If
+
+                        _bars(_observationIndex).Count = _columnCount
+                        _factorD = _factorD / _columnCount
+                        _bars(_observationIndex).xbar = _factorD
+
+                        ' Moving-average and EWMA values are marked unset with the sentinel before
+                        ' any are computed.
+                        If _chartParams.ShowMA = 1 Then
+                            _bars(_observationIndex).Ewmaxbar = -1.7E+308
+                            _bars(_observationIndex).ExLimits.Upper = -1.7E+308
+                            _bars(_observationIndex).ExLimits.Lower = -1.7E+308
+                        End If
+                        If _chartParams.ShowEwmaXbar = 1 Then
+                            _bars(_observationIndex).Ewmaxbar = -1.7E+308
+                            _bars(_observationIndex).ExLimits.Upper = -1.7E+308
+                            _bars(_observationIndex).ExLimits.Lower = -1.7E+308
+                        End If
+                        If _chartParams.ShowEwmaR = 1 Then
+                            _bars(_observationIndex).EwmaRbar = -1.7E+308
+                            _bars(_observationIndex).ErLimits.Upper = -1.7E+308
+                            _bars(_observationIndex).ErLimits.Lower = -1.7E+308
+                        End If
+
+                        ' Overall extremes of ranges and means across all subgroups, regardless of
+                        ' segment.
+                        MathHelper.TrackMinMax(_bars(_observationIndex).Range, _weight, _sigmaY)
+                        MathHelper.TrackMinMax(_bars(_observationIndex).xbar, _factorF, _factorE)
+
+                        If _columnCount > 0 And _segmentNumber > 0 Then
+                            If _columnCount < _chartParams.mincount(_segmentNumber) Then _chartParams.mincount(_segmentNumber) = _columnCount
+                        End If
+                        If _chartParams.MaxCount < _columnCount Then _chartParams.MaxCount = _columnCount
+                        If _pointGroups(_segmentNumber) < _columnCount Then _pointGroups(_segmentNumber) = _columnCount
+
+                        If _segmentNumber > 0 Then _groupSizes(_segmentNumber) = _groupSizes(_segmentNumber) + 1
+
+                        If _columnCount > 1 Then
+                            If _segmentNumber > 0 Then _symbolIndices(_segmentNumber) = _symbolIndices(_segmentNumber) + 1
+                            _labelCount = 0
+
+                            _bars(_observationIndex).StandardDeviation = 0.0#
+
+                            For _fontSize = 1 To _chartParams.NumVars
+
+                                If Not _flags(_fontSize) Then
+                                    ' Sum of squared deviations from the subgroup mean.
+                                    ' _labelCount skips the first present value, so _yCoords gains
+                                    ' n-1 per subgroup, its degrees of freedom. For values 2, 4
+                                    ' and 6 the mean is 4, the squared deviations total 8, and 2
+                                    ' is added to _yCoords.
+                                    _lambda = _kernelWeights(_fontSize) - _factorD
+                                    _lambda *= _lambda
+                                    _bars(_observationIndex).SSTotal += _lambda
+
+                                    If _segmentNumber > 0 Then
+                                        _xCoords(_segmentNumber) += _lambda
+                                    End If
+                                    _bars(_observationIndex).StandardDeviation += _lambda
+
+                                    If _labelCount = 1 Then
+                                        _bars(_observationIndex).SsTotalCount += 1
+                                        If _segmentNumber > 0 Then _yCoords(_segmentNumber) += 1.0#
+                                    End If
+
+                                    _labelCount = 1
+                                End If
+                            Next
+                            If _bars(_observationIndex).StandardDeviation > 0.0# Then
+                                ' Sample standard deviation with divisor n-1. For 2, 4 and 6 this
+                                ' is Sqrt(8 / 2) = 2. Subgroups with zero spread skip this block,
+                                ' so they add nothing to _weights but still count in Count, which
+                                ' lowers the average s.
+                                _bars(_observationIndex).StandardDeviation = Math.Sqrt(_bars(_observationIndex).StandardDeviation / (_columnCount - 1))
+
+                                ' s squared times (n-1) gives back the subgroup's sum of squares,
+                                ' and _pointSizes gains the matching n-1. Their ratio later gives
+                                ' the pooled variance across subgroups.
+                                _zCoords(_segmentNumber) += _bars(_observationIndex).StandardDeviation * _bars(_observationIndex).StandardDeviation * (_columnCount - 1)
+                                _pointSizes(_segmentNumber) += _columnCount - 1
+                                MathHelper.TrackMinMax(_bars(_observationIndex).StandardDeviation, _omega, _psi)
+                                If _segmentNumber > 0 Then _weights(_segmentNumber) += _bars(_observationIndex).StandardDeviation
+                            End If
+                        Else
+                            ' A single-value subgroup feeds the individuals totals: count, sum and
+                            ' sum of squares of its first value.
+                            If Not (_flags(1)) Then
+                                If _segmentNumber > 0 Then
+                                    _xValues(_segmentNumber) += 1.0#
+                                    _zValues(_segmentNumber) += _kernelWeights(1)
+                                    _yValues(_segmentNumber) += _kernelWeights(1) * _kernelWeights(1)
+                                End If
+                            End If
+                        End If
+                    End If
+                Next
+            Else
+
+                ReDim _pendingValues(_dataStart)
+                _chartParams.obscount = 0
+                ReDim _bars(_chartParams.Last)
+                ReDim _commandNames(_chartParams.Last)
+                ReDim _optionNames(_chartParams.Last)
+                ' Record input reads rows First to Last, keeping only rows that pass TryAdvance
+                ' and IsRowSelected.
+                For _binCount = _chartParams.First To _chartParams.Last
+                    If (_binCount Mod 1000 = 0) Then
+                        AppHelpers.Tick()
+                        RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & _binCount)
+                    End If
+                    If ConditionChecker.TryAdvance(_binCount) Then
+                        _isRowIncluded = IsRowSelected(_binCount)
+                        If _isRowIncluded Then
+                            ExportHelpers.ApplyRowValues(_binCount, _focusIndex, _valueItems, _pendingValues, _tableIndex)
+                            If _tableIndex <> 0 Then
+                                If _chartParams.LabelVar > 0 Then
+                                    If _valueItems(_focusIndex).IsMissing Then _tableIndex = _tableIndex - 1
+                                End If
+                            End If
+
+                            ' Same rule as the subgroup path, but the limit is NumVars and missing
+                            ' flags come from _valueItems rather than _flags.
+                            If _tableIndex >= _chartParams.NumVars Then
+                                '  Do Nothing
+                            Else
+                                _chartParams.obscount = _chartParams.obscount + 1
+
+                                _observationIndex = _chartParams.obscount
+                                _bars(_chartParams.obscount).Row = _binCount
+                                _bars(_chartParams.obscount).Segment = -1
+                                For _fontSize = 1 To _chartParams.CalcRows.NumSegments
+                                    If _chartParams.CalcRows.rFirst(_fontSize) <= _binCount Then
+                                        If _binCount <= _chartParams.CalcRows.RLast(_fontSize) Then
+                                            _bars(_chartParams.obscount).Segment = _fontSize
+                                        Else
+                                            _bars(_chartParams.obscount).Segment = 0 - _fontSize
+                                        End If
+                                    End If
+                                Next
+
+                                _segmentNumber = _bars(_chartParams.obscount).Segment
+                                _bars(_chartParams.obscount).Missing = _tableIndex
+
+                                If _chartParams.LabelVar > 0 Then
+                                    ' Labels here are read from the row's own values at LabelVar
+                                    ' and PointLabelVar.
+                                    _outputPath = CStr(_pendingValues(_chartParams.LabelVar))
+
+                                    If _outputPath > "" Then
+                                        _commandNames(_chartParams.obscount) = _outputPath
+                                    Else
+                                        _commandNames(_chartParams.obscount) = Format(_binCount, "")
+                                    End If
+                                Else
+                                    _commandNames(_chartParams.obscount) = Format(_binCount, "")
+                                End If
+
+                                If _chartParams.PointLabelVar > 0 Then
+                                    _outputPath = CStr(_pendingValues(_chartParams.PointLabelVar))
+
+                                    If _outputPath > "" Then
+                                        _optionNames(_chartParams.obscount) = _outputPath
+                                    Else
+                                        _optionNames(_chartParams.obscount) = ""
+                                    End If
+                                Else
+                                    _optionNames(_chartParams.obscount) = ""
+                                End If
+
+                                _columnCount = 0
+                                _factorD = 0
+                                _skewValue = 1.7E+308
+                                _biasValue = -1.7E+308
+                                ReDim Preserve _bars(_observationIndex).RawData(_chartParams.NumVars)
+
+                                For _fontSize = 1 To _chartParams.NumVars
+                                    If Not _valueItems(_fontSize).IsMissing Then
+                                        ' Values are read through VarNo, so a variable's position
+                                        ' need not match its column.
+                                        _factorA = CDbl(_pendingValues(_valueItems(_fontSize).VarNo))
+                                        _kernelWeights(_fontSize) = _factorA
+                                        MathHelper.TrackMinMax(_factorA, _residual, _variance)
+                                        MathHelper.TrackMinMax(_factorA, _skewValue, _biasValue)
+                                        _factorD = _factorD + _kernelWeights(_fontSize)
+                                        _columnCount = _columnCount + 1
+                                        _bars(_observationIndex).RawData(_columnCount) = _factorA
+                                    End If
+                                Next
+                                _bars(_observationIndex).NumRawData = _columnCount
+                                ReDim Preserve _bars(_observationIndex).RawData(_columnCount)
+                                _bars(_observationIndex).Range = _biasValue - _skewValue
+
+                                If _segmentNumber > 0 Then
+                                    _chartParams.Count(_segmentNumber) += 1
+                                    _cellCodes(_segmentNumber) += _columnCount
+                                    _meanTable(_segmentNumber, 1) += _factorD
+                                    _vectorValues(_segmentNumber) += _bars(_observationIndex).Range
+                                End If
+
+                                _bars(_observationIndex).Count = _columnCount
+                                _factorD = _factorD / _columnCount
+                                _bars(_observationIndex).xbar = _factorD
+
+                                If _chartParams.ShowMA = 1 Then
+                                    _bars(_observationIndex).Ewmaxbar = -1.7E+308
+                                    _bars(_observationIndex).ExLimits.Upper = -1.7E+308
+                                    _bars(_observationIndex).ExLimits.Lower = -1.7E+308
+                                End If
+                                If _chartParams.ShowEwmaXbar = 1 Then
+                                    _bars(_observationIndex).Ewmaxbar = -1.7E+308
+                                    _bars(_observationIndex).ExLimits.Upper = -1.7E+308
+                                    _bars(_observationIndex).ExLimits.Lower = -1.7E+308
+                                End If
+
+                                If _chartParams.ShowEwmaR = 1 Then
+                                    _bars(_observationIndex).EwmaRbar = -1.7E+308
+                                    _bars(_observationIndex).ErLimits.Upper = -1.7E+308
+                                    _bars(_observationIndex).ErLimits.Lower = -1.7E+308
+                                End If
+
+                                MathHelper.TrackMinMax(_bars(_observationIndex).Range, _weight, _sigmaY)
+                                MathHelper.TrackMinMax(_bars(_observationIndex).xbar, _factorF, _factorE)
+
+                                If _columnCount > 0 And _segmentNumber > 0 Then
+                                    If _columnCount < _chartParams.mincount(_segmentNumber) Then _chartParams.mincount(_segmentNumber) = _columnCount
+                                End If
+                                If _chartParams.MaxCount < _columnCount Then _chartParams.MaxCount = _columnCount
+                                If _pointGroups(_segmentNumber) < _columnCount Then _pointGroups(_segmentNumber) = _columnCount
+
+                                If _segmentNumber > 0 Then _groupSizes(_segmentNumber) = _groupSizes(_segmentNumber) + 1
+
+                                If _columnCount > 1 Then
+
+                                    If _segmentNumber > 0 Then _symbolIndices(_segmentNumber) = _symbolIndices(_segmentNumber) + 1
+                                    _labelCount = 0
+
+                                    _bars(_observationIndex).StandardDeviation = 0.0#
+
+                                    For _fontSize = 1 To _chartParams.NumVars
+
+                                        If Not _valueItems(_fontSize).IsMissing Then
+                                            _lambda = _kernelWeights(_fontSize) - _factorD
+                                            _lambda *= _lambda
+                                            _bars(_observationIndex).SSTotal += _lambda
+
+                                            If _segmentNumber > 0 Then
+                                                _xCoords(_segmentNumber) += _lambda
+                                            End If
+                                            _bars(_observationIndex).StandardDeviation += _lambda
+
+                                            If _labelCount = 1 Then
+                                                _bars(_observationIndex).SsTotalCount += 1
+                                                If _segmentNumber > 0 Then _yCoords(_segmentNumber) += 1.0#
+                                            End If
+
+                                            _labelCount = 1
+                                        End If
+                                    Next
+
+                                    If _bars(_observationIndex).StandardDeviation > 0.0# Then
+                                        _bars(_observationIndex).StandardDeviation = Math.Sqrt(_bars(_observationIndex).StandardDeviation / (_columnCount - 1))
+
+                                        _zCoords(_segmentNumber) += _bars(_observationIndex).StandardDeviation * _bars(_observationIndex).StandardDeviation * (_columnCount - 1)
+                                        _pointSizes(_segmentNumber) += _columnCount - 1
+                                        MathHelper.TrackMinMax(_bars(_observationIndex).StandardDeviation, _omega, _psi)
+                                        If _segmentNumber > 0 Then _weights(_segmentNumber) += _bars(_observationIndex).StandardDeviation
+                                    End If
+                                Else
+
+                                    If Not _valueItems(1).IsMissing Then
+                                        If _segmentNumber > 0 Then
+                                            _xValues(_segmentNumber) += 1.0#
+                                            _zValues(_segmentNumber) += _kernelWeights(1)
+                                            _yValues(_segmentNumber) += _kernelWeights(1) * _kernelWeights(1)
+                                        End If
+                                    End If
+                                End If
+                            End If
+                        End If
+                    End If
+                Next
+            End If
+
+            AppHelpers.Tick()
+            ' Stops when no subgroup kept any value.
+            If _chartParams.MaxCount <= 0 Or _chartParams.obscount < 1 Then
+                _titleText = _columnLabels(117)
+                Exit Sub
+            End If
+
+            ' _bars is trimmed to the subgroups actually kept, so later loops can run to obscount
+            ' or UBound.
+            ReDim Preserve _bars(_chartParams.obscount)
+
+            For _segmentNumber = 1 To _minorTickCount
+
+                ' d2, d3 and c4 depend only on the largest subgroup size seen in any segment. A
+                ' largest size of 1 uses n = 2, the span of a moving range. The result is the same
+                ' on every pass of this loop.
+                If _chartParams.MaxCount > 1 Then
+                    _maximumStep = MathHelper2.GetD2Factor(_chartParams.MaxCount, _coefficients)
+                    _d3Factor = MathHelper2.GetD3Factor(_chartParams.MaxCount, ControlFactorTable)
+                    AdjustedSigma = MathHelper2.GetC4Factor(_chartParams.MaxCount)
+                    _chartParams.FirstMeanConstant = MathHelper2.GetFirstMeanConstant(_chartParams.MaxCount, AdjustedSigma)
+                Else
+                    _maximumStep = MathHelper2.GetD2Factor(2, _coefficients)
+                    _d3Factor = MathHelper2.GetD3Factor(2, ControlFactorTable)
+                    AdjustedSigma = MathHelper2.GetC4Factor(2.0#)
+                    _chartParams.FirstMeanConstant = MathHelper2.GetFirstMeanConstant(2, AdjustedSigma)
+                End If
+
+                If _yCoords(_segmentNumber) > 1.0# Then
+                    ' Pooled variance is the summed squares divided by the summed degrees of
+                    ' freedom. It is taken only when the segment has more than one degree of
+                    ' freedom in total; otherwise it is set to 0.
+                    _knotVector(_segmentNumber) = _xCoords(_segmentNumber) / _yCoords(_segmentNumber)
+                    If _passMode = 1 Then
+                        _smoothedGrid(_segmentNumber, 1) = Math.Sqrt(_zCoords(_segmentNumber) / _pointSizes(_segmentNumber))
+                    End If
+                Else
+                    _knotVector(_segmentNumber) = 0.0#
+                    _smoothedGrid(_segmentNumber, 1) = 0.0#
+                End If
+
+                ' With only one value per subgroup, the range is replaced by the moving range
+                ' between consecutive observations. This runs over all observations in order,
+                ' ignoring segment boundaries. For means 5, 8 and 6 the moving ranges are 3 and 2,
+                ' so the average is 2.5. The first observation keeps the sentinel.
+                If _chartParams.MaxCount = 1 Then
+                    _chartParams.RangeChart = 0
+                    RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _columnLabels(133))
+                    _mode = 0
+                    _zScore = 0.0#
+                    _upperBound = -1.7E+308
+
+                    For _observationIndex = 1 To _chartParams.obscount
+                        If _observationIndex Mod 1000 = 0 Then
+                            AppHelpers.Tick()
+                            RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & _observationIndex)
+                        End If
+                        _densityValue = _bars(_observationIndex).xbar
+
+                        ' Only pairs where both values are real are used, so sentinel means never
+                        ' produce a moving range.
+                        If _upperBound <> -1.7E+308 And _densityValue <> -1.7E+308 Then
+                            _mode = _mode + 1
+                            _bars(_observationIndex).Range = Math.Abs(_upperBound - _densityValue)
+                            MathHelper.TrackMinMax(_bars(_observationIndex).Range, _weight, _sigmaY)
+                            _zScore = _zScore + _bars(_observationIndex).Range
+                        Else
+                            _bars(_observationIndex).Range = -1.7E+308
+                        End If
+                        If _densityValue <> -1.7E+308 Then _upperBound = _densityValue
+                    Next
+                    AppHelpers.Tick()
+                    If _mode > 0 Then
+                        _powerValue = _zScore / _mode
+                    Else
+                        _powerValue = 0.0#
+                    End If
+                End If
+
+                ' The grand mean is weighted by values, not subgroups. A subgroup summing to 10
+                ' over 2 values and another summing to 30 over 3 values give 40 / 5 = 8, not the
+                ' mean of 5 and 10.
+                If _cellCodes(_segmentNumber) > 0 Then
+                    _pairMatrix(_segmentNumber, 1) = _meanTable(_segmentNumber, 1) / _cellCodes(_segmentNumber)
+                    _pairMatrix(_segmentNumber, 2) = _pairMatrix(_segmentNumber, 1)
+                    _pairMatrix(_segmentNumber, 3) = _pairMatrix(_segmentNumber, 1)
+                End If
+
+                If _chartParams.Count(_segmentNumber) > 0 Then
+                    If _chartParams.MaxCount > 1 Then
+                        ' R-bar is the sum of ranges divided by the number of subgroups in the
+                        ' segment. Column 3 holds s-bar the same way, and column 1 holds the
+                        ' pooled sd.
+                        _matrixB(_segmentNumber, 2) = _vectorValues(_segmentNumber) / _chartParams.Count(_segmentNumber)
+                        _matrixB(_segmentNumber, 3) = _matrixB(_segmentNumber, 2)
+                        _matrixB(_segmentNumber, 1) = _matrixB(_segmentNumber, 2)
+                        _transitionMatrix(_segmentNumber, 3) = _weights(_segmentNumber) / _chartParams.Count(_segmentNumber)
+                        _transitionMatrix(_segmentNumber, 2) = _transitionMatrix(_segmentNumber, 3)
+                        _transitionMatrix(_segmentNumber, 1) = _smoothedGrid(_segmentNumber, 1)
+                    Else
+                        _matrixB(_segmentNumber, 2) = _powerValue
+                        _matrixB(_segmentNumber, 3) = _powerValue
+                        _matrixB(_segmentNumber, 1) = _powerValue
+                        _transitionMatrix(_segmentNumber, 3) = 0.0#
+                        _transitionMatrix(_segmentNumber, 2) = 0.0#
+                        If _xValues(_segmentNumber) > 0.0# Then
+                            _zValues(_segmentNumber) = _zValues(_segmentNumber) / _xValues(_segmentNumber)
+                            ' Sample variance of single values from running sums: (sum of x
+                            ' squared - n * mean squared) / (n - 1). For 2, 4 and 6 this is (56 -
+                            ' 48) / 2 = 4, giving an sd of 2. Negative results from rounding are
+                            ' clamped to 0 before the square root.
+                            _transitionMatrix(_segmentNumber, 1) = (_yValues(_segmentNumber) - _zValues(_segmentNumber) * _zValues(_segmentNumber) * _xValues(_segmentNumber)) / (_xValues(_segmentNumber) - 1.0#)
+
+                            If _transitionMatrix(_segmentNumber, 1) < 0.0# Then _transitionMatrix(_segmentNumber, 1) = 0.0#
+                            _transitionMatrix(_segmentNumber, 1) = Math.Sqrt(_transitionMatrix(_segmentNumber, 1))
+                            _yScale = MathHelper2.GetC4Factor(_xValues(_segmentNumber))
+                            ' The individuals sigma estimate is the sd divided by c4 for the
+                            ' number of single values.
+                            _smoothedGrid(_segmentNumber, 1) = _transitionMatrix(_segmentNumber, 1) / _yScale
+                        End If
+                    End If
+                End If
+
+                ' _limitMode picks which sigma column feeds the limits. Column 0 is the fixed
+                ' sigma, column 1 the pooled or individuals sd, column 2 R-bar / d2, and column 3
+                ' s-bar / c4.
+                Select Case _displayMode
+                    Case 0
+                        If _chartParams.RangeChart = 0 Then
+                            _limitMode = 2
+                        Else
+                            _limitMode = 3
+                        End If
+                    Case 1
+                        _limitMode = 1
+                    Case 2, 3
+                        _limitMode = 0
+                End Select
+
+                ' _yOffset holds c4 and _scaleFactor holds d2 for the fixed-sigma and estimate
+                ' steps below.
+                _yOffset = AdjustedSigma
+                _chartParams.ThirdMeanConstant = _d3Factor
+                _scaleFactor = _maximumStep
+
+                ' Column 0 holds the fixed sigma. It is 0 when none is set, one value for
+                ' StageType 0, and otherwise one value per segment; segments past _groupCount
+                ' reuse the entry at _levelCount.
+                If _passMode = 1 Then
+                    If _isCompact = 0 Then
+                        _smoothedGrid(_segmentNumber, 0) = 0.0#
+                    ElseIf _chartParams.StageType = 0 Then
+                        _smoothedGrid(_segmentNumber, 0) = _chartParams.FixedSigma
+                    ElseIf _segmentNumber <= _groupCount Then
+                        _smoothedGrid(_segmentNumber, 0) = _rightSeries(_segmentNumber)
+                    Else
+                        _smoothedGrid(_segmentNumber, 0) = _rightSeries(_levelCount)
+                    End If
+                End If
+
+                ' From a fixed sigma, the expected range is sigma * d2. The expected s is sigma *
+                ' c4 unless _replicateCount is 1, in which case it is sigma itself.
+                _matrixB(_segmentNumber, 0) = _smoothedGrid(_segmentNumber, 0) * _scaleFactor
+
+                If _replicateCount = 1 Then
+                    _transitionMatrix(_segmentNumber, 0) = _smoothedGrid(_segmentNumber, 0)
+                Else
+                    _transitionMatrix(_segmentNumber, 0) = _smoothedGrid(_segmentNumber, 0) * _yOffset
+                End If
+
+                If _passMode = 1 Then
+                    If _chartParams.FixedMeanInt = 0 Then
+                        _pairMatrix(_segmentNumber, 0) = 0.0#
+                    ElseIf _chartParams.StageType = 0 Then
+                        _pairMatrix(_segmentNumber, 0) = _chartParams.fixedxbar
+                    ElseIf _segmentNumber <= _levelCount Then
+                        _pairMatrix(_segmentNumber, 0) = _leftSeries(_segmentNumber)
+                    Else
+                        _pairMatrix(_segmentNumber, 0) = _leftSeries(_levelCount)
+                    End If
+                End If
+
+                AppHelpers.Tick()
+
+                ' The result arrays copy columns 0 to 3: fixed values in column 0 and estimates in
+                ' columns 1 to 3.
+                _rangeValues(_segmentNumber, 0) = _smoothedGrid(_segmentNumber, 0)
+                _controlFactorMatrix(_segmentNumber, 0) = _matrixB(_segmentNumber, 0)
+                _covariance(_segmentNumber, 0) = _transitionMatrix(_segmentNumber, 0)
+                _meanTable(_segmentNumber, 0) = _pairMatrix(_segmentNumber, 0)
+                ' Sigma estimates from R-bar / d2 and s-bar / c4. With subgroups of 5 (d2 =
+                ' 2.326), an R-bar of 4.652 gives a sigma of 2.
+                _smoothedGrid(_segmentNumber, 2) = _matrixB(_segmentNumber, 2) / _scaleFactor
+                _smoothedGrid(_segmentNumber, 3) = _transitionMatrix(_segmentNumber, 3) / _yOffset
+                _smoothedGrid(_segmentNumber, 1) = _transitionMatrix(_segmentNumber, 1)
+
+                For _fontSize = 1 To 3
+                    _rangeValues(_segmentNumber, _fontSize) = _smoothedGrid(_segmentNumber, _fontSize)
+                    _covariance(_segmentNumber, _fontSize) = _transitionMatrix(_segmentNumber, _fontSize)
+                    _meanTable(_segmentNumber, _fontSize) = _pairMatrix(_segmentNumber, _fontSize)
+                    _controlFactorMatrix(_segmentNumber, _fontSize) = _matrixB(_segmentNumber, _fontSize)
+                Next
+            Next
+
+            If _passMode = 1 Then
+                For _segmentNumber = 1 To _minorTickCount
+                    ' The selected sigma column replaces column 0. The center uses the grand mean
+                    ' unless a fixed mean is set.
+                    _smoothedGrid(_segmentNumber, 0) = _rangeValues(_segmentNumber, _limitMode)
+                    If _chartParams.FixedMeanInt = 0 Then
+                        _pairMatrix(_segmentNumber, 0) = _meanTable(_segmentNumber, 1)
+                    Else
+                        _pairMatrix(_segmentNumber, 0) = _meanTable(_segmentNumber, 0)
+                    End If
+                Next
+            End If
+
+            If _passMode = 2 Then
+                If _minorTickCount > 1 Then
+                    oldcalcrow = 1
+                    For obsno = 1 To _chartParams.obscount
+                        ' When the segment changes, the index of the last observation in the
+                        ' previous segment is appended to the label prefix.
+                        If _bars(obsno).Segment <> oldcalcrow Then
+                            i = obsno - 1
+                            _labelPrefix = _labelPrefix & StringTable2.GetText(50052) & i.ToString & StringTable2.GetText(820160)
+                            oldcalcrow = _bars(obsno).Segment
+                        End If
+                    Next
+                Else
+                    _labelPrefix = ""
+                End If
+            End If
+
+            ' Moving-average and EWMA extremes are reset to the sentinels so ComputeControlLimits
+            ' can track them afresh.
+            _chartParams.MAmin = 1.7E+308
+            _chartParams.MAmax = -1.7E+308
+            _chartParams.xewmamin = 1.7E+308
+            _chartParams.xewmamax = -1.7E+308
+            _chartParams.REWMAmin = 1.7E+308
+            _chartParams.REWMAmax = -1.7E+308
+
+            _minRows = 1
+
+            _chartParams.ChartType = 1
+            _chartParams.ChartType = 0
+            ' Runs after every per-segment array above is filled.
+            ComputeControlLimits()
+            ComputeCapability()
+
+        End Sub
+
+    End Class
+
+End Namespace

@@ -1,0 +1,104 @@
+Namespace Charting
+Partial Friend NotInheritable Class ReportBuilder13
+
+
+        ''' <summary>
+        ''' Writes the section for the current segment: group size, mean, then one row per limit
+        ''' with the factor-based value beside the value found. Every table is read at the same
+        ''' _segmentNumber row.
+        ''' </summary>
+        Private Sub BuildChartSection()
+            If _chartParams.RangeChart = 0 Then
+                _fileName = StringTable2.GetText(179036)
+                _leftPadding = _chartParams.rbarLow(_segmentNumber)
+                _rightPadding = _chartParams.rbarUp(_segmentNumber)
+            Else ' Standard Deviation Chart
+                _fileName = StringTable2.GetText(413402)
+                _leftPadding = _chartParams.sbarLow(_segmentNumber)
+                _rightPadding = _chartParams.sbarUp(_segmentNumber)
+            End If
+
+            ' A range or standard deviation cannot be negative, so a negative lower limit is
+            ' raised to zero.
+            If _leftPadding < 0 Then _leftPadding = 0
+            ReportSettings.LayoutSettings.ReportStyle = 18
+            With _panel
+                RichTextHelper.AppendNote(.RichTextBox_Notes, _columnLabels(20))
+            End With
+            TitleBlock.TitleRuler = _rulers(6)
+            ReportPrinter.PrintReport(TitleBlock)
+            ReportPrinter.ApplyTabsToSelection(_rulers(1), TitleBlock)
+            AppHelpers.Tick()
+            ReportPrinter.SetPosition(TitleBlock, 1, 1)
+            TitleBlock.FirstSectionTitle = 1
+            ReportPrinter.WriteLabel(StringTable2.GetText(820165) & _segmentLabel, StringTable2.GetText(820165) & _segmentLabel, 0, TitleBlock)
+            ReportPrinter.AddSection(124, 20, _sectionIndex, _sections)
+            ReportPrinter.ApplyTabsToSelection(_rulers(2), TitleBlock)
+            ReportPrinter.SetPosition(TitleBlock, 0, 0)
+            ReportPrinter.WriteCell(StringTable2.GetText(820212) & _errorText, 0, _groupSizes(_segmentNumber), _decimalPlaces2, TitleBlock)
+            ReportPrinter.Commit(TitleBlock)
+            ReportPrinter.ApplyTabsToSelection(_rulers(10), TitleBlock)
+            ReportPrinter.SetPosition(TitleBlock, 1, 1)
+            ReportPrinter.WriteCell(StringTable2.GetText(820233), 0, StringTable2.GetText(725179), 0, TitleBlock)
+            ReportPrinter.SetPosition(TitleBlock, 0, 0)
+            ReportPrinter.WriteCell(StringTable2.GetText(820264), 0, _meanTable(_segmentNumber, 1), _decimalPlaces2, TitleBlock)
+            ' If Fixed Mean then Enter, Else Skip
+            If _chartParams.FixedMeanInt = 1 Then
+                ReportPrinter.WriteCell(StringTable2.GetText(820311), 0, _meanTable(_segmentNumber, 0), _decimalPlaces2, TitleBlock)
+            End If
+            ReportPrinter.Commit(TitleBlock)
+            ReportPrinter.ApplyTabsToSelection(_rulers(11), TitleBlock)
+            ReportPrinter.SetPosition(TitleBlock, 1, 1)
+            TitleBlock.FirstSectionTitle = 1
+            ReportPrinter.WriteLabel(StringTable2.GetText(820368) & _segmentLabel, StringTable2.GetText(820368) & _segmentLabel, 0, TitleBlock)
+            ReportPrinter.AddSection(125, 25, _sectionIndex, _sections)
+            ' Start the Box
+
+            ReportPrinter.Commit(TitleBlock)
+            ' The preceding Commit ends the title line so the underline applies only to the two
+            ' header rows.
+            TitleBlock.Underline = -1 '(underline)
+            ReportPrinter.WriteCell(StringTable2.GetText(11506), 0, StringTable2.GetText(756746), 0, StringTable2.GetText(756746), 0, TitleBlock)
+            ReportPrinter.WriteCell(StringTable2.GetText(290665), 0, StringTable2.GetText(318728), 0, StringTable2.GetText(755524), 0, TitleBlock)
+            ReportPrinter.SetPosition(TitleBlock, 0, 0)
+
+            ' The mark goes only on the row whose column index equals _limitMode (1, 2 or 3). Each
+            ' row resets _outputPath to "" so a mark from an earlier row is not carried over.
+            If _limitMode = 2 Then
+                _outputPath = StringTable2.GetText(181313)
+            Else
+                _outputPath = ""
+            End If
+            ReportPrinter.WriteCell(StringTable2.GetText(820417) & _outputPath, 0, _controlFactorMatrix(_segmentNumber, 2), _decimalPlaces2, _rangeValues(_segmentNumber, 2), _decimalPlaces2, TitleBlock)
+
+            ' When _sequenceNumber is 2, the column 3 row is left out and the column 1 row takes a
+            ' different label.
+            If _sequenceNumber <> 2 Then
+                If _limitMode = 3 Then
+                    _outputPath = StringTable2.GetText(181313)
+                Else
+                    _outputPath = ""
+                End If
+                ReportPrinter.WriteCell(StringTable2.GetText(820446) & _outputPath, 0, _covariance(_segmentNumber, 3), _decimalPlaces2, _rangeValues(_segmentNumber, 3), _decimalPlaces2, TitleBlock)
+            End If
+            If _limitMode = 1 Then
+                _outputPath = StringTable2.GetText(181313)
+            Else
+                _outputPath = ""
+            End If
+
+            If _sequenceNumber = 2 Then
+                ReportPrinter.WriteCell(StringTable2.GetText(751054) & _outputPath, 0, _covariance(_segmentNumber, 1), _decimalPlaces2, _rangeValues(_segmentNumber, 1), _decimalPlaces2, TitleBlock)
+            Else
+                ReportPrinter.WriteCell(StringTable2.GetText(820501) & _outputPath, 0, _covariance(_segmentNumber, 1), _decimalPlaces2, _rangeValues(_segmentNumber, 1), _decimalPlaces2, TitleBlock)
+            End If
+            ' This row appears only for display modes 2 and 3. Its middle cell is left blank and
+            ' only the column 0 value is shown.
+            If _displayMode = 2 Or _displayMode = 3 Then ReportPrinter.WriteCell(StringTable2.GetText(820552), 0, "", 0, _rangeValues(_segmentNumber, 0), _decimalPlaces2, TitleBlock)
+            ReportPrinter.Commit(TitleBlock)
+            ReportPrinter.WriteCell(StringTable2.GetText(820583), 0, TitleBlock)
+            ReportPrinter.Commit(TitleBlock)
+            ReportPrinter.Commit(TitleBlock)
+        End Sub
+    End Class
+End Namespace

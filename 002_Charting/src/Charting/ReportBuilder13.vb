@@ -1,0 +1,396 @@
+Namespace Charting
+Partial Friend NotInheritable Class ReportBuilder13
+
+#Region "Declarations"
+
+    ''' <summary>
+    ''' MinX and MaxX both start at 0.0, so their span is zero until they are set. A scale worked
+    ''' out by dividing by that span with "/" gives Infinity, for example 500 / (0 - 0), or NaN if
+    ''' the numerator is also 0, for example 0 / 0. Neither case raises an exception.
+    ''' </summary>
+    Private MinX As Double
+    Private MaxX As Double
+    Private _breakParms As PlotData.BreakParmType
+    Private _pointCount As Integer
+    ''' <summary>
+    ''' The scale and offset fields start at 0.0, so a coordinate mapped through an unset scale
+    ''' collapses to the offset. An integer division ("\") by an unset scale throws
+    ''' DivideByZeroException instead of returning Infinity.
+    ''' </summary>
+    Private _yScale As Double
+    Private _xScale As Double
+    Private _yOffset As Double
+    Private _xOffset As Double
+    Private AdjustedSigma As Double
+    Private _sampleCount As Integer
+    Private _gridSpacing As Double
+    Private _labelCount As Integer
+    Private _lowerLimit As Double
+    Private _upperLimit As Double
+    Private _meanValue As Double
+    Private _balance As Double
+    Private _rangeValue As Double
+    ''' <summary>
+    ''' Array fields are Nothing until a ReDim, so UBound on one before it is dimensioned throws.
+    ''' Code that may run before the data is loaded has to test for Nothing first.
+    ''' </summary>
+    Private _sampleNames() As String
+    Private _rowCount As Integer
+    Private _columnCount As Integer
+
+    Private _leftMargin As Double
+    Private _rightMargin As Double
+    Private _topMargin As Double
+    Private _bottomMargin As Double
+    ''' <summary>
+    ''' String fields start as Nothing rather than as an empty string. String.IsNullOrEmpty treats
+    ''' both the same, but a plain = "" test on Nothing is true in Visual Basic while .Length
+    ''' throws.
+    ''' </summary>
+    Private _outputPath As String
+    Private _remainder As Double
+    Private _thresholdValue As Double
+    Private _baselineValue As Double
+    Private _peakValue As Double
+    Private _troughValue As Double
+    Private _offsetValue As Double
+    Private _coefficients() As Double
+    Private _ratio As Double
+    Private _scaleFactor As Double
+    Private _minimumStep As Double
+    Private _maximumStep As Double
+    Private ControlFactorTable() As Double
+
+    Private _deltaX As Double
+    Private _deltaY As Double
+    Private _d3Factor As Double
+    Private _variance As Double
+    Private _residual As Double
+    Private _decimalPlaces2 As Integer
+    Private _endIndex As Integer
+    Private _groupIndices() As Integer
+    Private _sigma As Double
+    Private _orderIndices() As Integer
+    Private _rankIndices() As Integer
+
+    Private _tickInterval As Double
+    Private CurrentFactor As Double
+    Private _axisMax As Double
+    Private _cornerX As Double
+    Private _cornerY As Double
+    Private _pivotValue As Double
+    Private _gain As Double
+    Private _isCompact As Integer
+
+    Private _titleText As String
+    ''' <summary>
+    ''' This reference is Nothing until a panel is assigned, and any member access through it before
+    ''' then throws NullReferenceException.
+    ''' </summary>
+    Private _panel As BRAVATRO.PanelFrm
+    Private TitleBlock As PlotData.HeType
+    Private _fontSize As Integer
+    Private _lineWidth As Integer
+    Private _markerSize As Integer
+    Private _decimalPlaces As Integer
+
+    Private _xValues() As Double
+    Private _yValues() As Double
+    Private _zValues() As Double
+    Private _scatterInput As PlotData.ScatPlotInType
+
+    Private _categoryIndices() As Integer
+    Private _iterationCount As Integer
+    ''' <summary>
+    ''' The counts and limits start at 0, so a For loop bounded by an unset limit, such as 1 To
+    ''' _maxIterations, runs no times rather than failing.
+    ''' </summary>
+    Private _maxIterations As Integer
+    Private _observationIndex As Integer
+    Private _processedCount As Integer
+    Private _skippedCount As Integer
+    Private _lowerBound As Double
+    Private _upperBound As Double
+
+    ''' <summary>
+    ''' Each factor list is a separate array of the same type. Resizing or clearing one leaves the
+    ''' others untouched, so lists that are read together must be dimensioned together.
+    ''' </summary>
+    Private _primaryFactors() As StatisticalTypes.FactorType
+    Private _secondaryFactors() As StatisticalTypes.FactorType
+    Private _interactionFactors() As StatisticalTypes.FactorType
+    Private _blockFactors() As StatisticalTypes.FactorType
+    Private _treatmentFactors() As StatisticalTypes.FactorType
+    Private _errorFactors() As StatisticalTypes.FactorType
+    Private _residualFactors() As StatisticalTypes.FactorType
+    Private _nestedFactors() As StatisticalTypes.FactorType
+    Private _crossFactors() As StatisticalTypes.FactorType
+    Private _randomFactors() As StatisticalTypes.FactorType
+    Private _fixedFactors() As StatisticalTypes.FactorType
+    Private _pooledFactors() As StatisticalTypes.FactorType
+    Private _allFactors() As StatisticalTypes.FactorType
+    Private _selectedFactors() As StatisticalTypes.FactorType
+
+    Private _meanShift As Double
+    Private _spreadValue As Double
+    Private _passMode As Integer
+    Private _leftSeries() As Double
+    Private _rightSeries() As Double
+    Private _levelCount As Integer
+    Private _groupCount As Integer
+
+    Private _blockCount As Integer
+    Private _replicateCount As Integer
+    Private _baseLabel As String
+    Private _rowOrder() As Integer
+    Private _columnOrder() As Integer
+    Private _dataStart As Integer
+    Private _dataEnd As Integer
+    Private _tableIndex As Integer
+    Private _recordCount As Integer
+
+    Private _powerValue As Double
+    ''' <summary>
+    ''' The Integer mode fields start at 0, so 0 is the mode any check sees before one is chosen.
+    ''' </summary>
+    Private _printMode As Integer
+    Private _matPrint As MatrixPrinter.MatPrintType
+    Private _precision As Integer
+    Private _widthFactor As Integer
+    Private _heightFactor As Integer
+    Private _pageIndex As Integer
+    Private _pageCount As Integer
+    Private _copyCount As Integer
+    Private _headerLabels() As String
+    Private _footerLines As Integer
+    Private _fileName As String
+    Private _leftPadding As Double
+    Private _rightPadding As Double
+
+    Private _topRow As Integer
+    Private _bottomRow As Integer
+    Private _leftColumn As Integer
+    Private _rightColumn As Integer
+    Private _selectedRow As Integer
+    Private _selectedColumn As Integer
+    Private _highlightIndex As Integer
+    Private _hoverIndex As Integer
+    Private _dragIndex As Integer
+    Private _dropIndex As Integer
+
+    Private _scaleTable() As Double
+    Private _bufferIndex As Integer
+    Private _minorTickCount As Integer
+    Private _labelStep As Integer
+    Private _labelOffset As Integer
+    Private _columnWidth As Integer
+    Private _rowHeight As Integer
+    Private _headerHeight As Integer
+    Private _footerHeight As Integer
+    Private _gutterWidth As Integer
+    Private _indentLevel As Integer
+    Private _visibleCount As Integer
+    Private _hiddenCount As Integer
+    Private _totalCount As Integer
+    Private _pendingCount As Integer
+    Private _failedCount As Integer
+    Private _retryCount As Integer
+    Private _timeoutMs As Integer
+    Private _delayMs As Integer
+    Private _batchSize As Integer
+    Private _chunkSize As Integer
+    Private _queueLength As Integer
+    Private _bufferLength As Integer
+
+    ''' <summary>
+    ''' Booleans start False, so a row counts as excluded until this is set.
+    ''' </summary>
+    Private _isRowIncluded As Boolean
+
+    Private _colorIndices() As Integer
+    Private _shapeIndex As Integer
+    Private _styleIndex As Integer
+    Private _symbolIndices() As Integer
+    Private _groupSizes() As Integer
+    Private _fillIndices() As Integer
+    Private _anchorIndex As Integer
+    Private _focusIndex As Integer
+
+    Private _channels() As PlotData.VariableInfo
+    Private _bars() As ChartDataModule.Xbartype
+
+
+    Private _commandNames() As String
+    Private _optionNames() As String
+    Private _cells() As Object
+    Private _rawParams() As Object
+    Private _cellCodes() As Integer
+    Private _alphaLevel As Double
+    Private _betaLevel As Double
+    Private _gammaLevel As Double
+    Private _ranks() As Integer
+    Private _lowerFence As Double
+    Private _upperFence As Double
+    Private _centerLine As Double
+    Private _limitValue As Double
+
+    Private _chartParams As ChartDataModule.QCXbarParmsType
+
+    Private _groupCount2 As Integer
+
+    Private _isDirty As Boolean
+    Private _flags() As Boolean
+    Private _mode As Integer
+    Private _sigmaX As Double
+    Private _sigmaY As Double
+    Private _weight As Double
+    Private _countLimit As Integer
+    Private _vectorValues() As Double
+    ''' <summary>
+    ''' ReDim Preserve on a two-dimensional array can only resize the last dimension. Changing the
+    ''' row count of this or any other (,) field needs a fresh ReDim, which loses the contents, or a
+    ''' manual copy.
+    ''' </summary>
+    Private _controlFactorMatrix(,) As Double
+    Private _matrixB(,) As Double
+    Private _constant As Double
+    Private _matrixC(,) As Double
+    Private _rUpperExtreme As Double
+    Private _intercept As Double
+    Private _sampleSize As Integer
+    Private _correlation As Double
+    Private _degreesOfFreedom As Integer
+    Private _chiSquare As Double
+    Private _binCount As Integer
+    Private _segmentLabel As String
+    Private _chartLabel As String
+    Private _zScore As Double
+    Private _columnLabels() As String
+    Private _rulers() As PlotData.RulerType
+    Private _minRows As Integer
+    Private _maxRows As Integer
+    Private _lambda As Double
+    Private _weights() As Double
+    Private _covariance(,) As Double
+
+    Private _kappa As Double
+    Private _theta As Double
+    Private _transitionMatrix(,) As Double
+    Private _phi As Double
+    Private _designMatrix(,) As Double
+    Private _psi As Double
+    Private _omega As Double
+    Private _sigmaZ As Double
+    Private _rho As Double
+
+    Private _sectionIndex As Integer
+    Private _sections() As PlotData.SectionListType
+    Private _segmentNumber As Integer
+    Private _lastSection As Integer
+
+    Private _rangeValues(,) As Double
+    Private _smoothedGrid(,) As Double
+    Private _residualGrid(,) As Double
+    Private _aspectRatio As Double
+    Private _scatterPlots() As ChartStructures.ScatterPlotType
+
+    Private _plotTitle As String
+    Private _scatterMaker As PlotData.ScatPlotMakeType
+    Private _jitter As Double
+    Private _xCoords() As Double
+    Private _yCoords() As Double
+    Private _zCoords() As Double
+    Private _pointSizes() As Double
+
+    Private _pointGroups() As Integer
+    Private _markerAlpha As Double
+    Private _markerBeta As Double
+    Private _limitMode As Integer
+    Private _seriesOffset As Double
+    Private _cellMatrix(,) As Integer
+
+    Private _cellCount As Integer
+    Private _exponent As Double
+    Private _logBase As Double
+    Private _curvature As Double
+    Private _torsion As Double
+    Private _knotVector() As Double
+
+    Private _splineTension As Double
+    Private _dampingFactor As Double
+    Private _height As Double
+    Private _limitWidth As Double
+    Private _forceValue As Double
+    Private _pressureValue As Double
+    Private _mergeIndices() As Integer
+
+    Private _tempValue As Double
+
+    Private _displayMode As Integer
+    Private _densityValue As Double
+    Private _lagCount As Integer
+
+    Private _factorBuffer() As StatisticalTypes.FactorType
+    Private _varInfo As ImportSettings.VarInfoType
+    Private _valueItems() As ValueModule.ValueType
+    Private _valueCache() As ValueModule.ValueType
+    Private _rowLabelTable() As String
+    Private _keyNames() As String
+    Private _factorA As Double
+
+    Private _factorB As Double
+    Private _factorC As Double
+    Private _factorD As Double
+    Private _factorE As Double
+    Private _factorF As Double
+    Private _pairMatrix(,) As Double
+    Private _meanTable(,) As Double
+    Private _quadMatrix(,) As Double
+    Private _stepIndex As Integer
+    Private _cumulative() As Double
+    Private _sampleMean As Double
+    Private _cellValues() As Object
+    Private _cursorIndex As Integer
+    Private _errorBound As Double
+    Private _confidence As Double
+    Private _biasValue As Double
+    Private _skewValue As Double
+    Private _pendingValues() As Object
+    Private _histogram() As Double
+    Private _kernelWeights() As Double
+    Private _formulaNames() As String
+    Private _unitNames() As String
+    Private _sourceName As String
+    Private _kurtosisValue As Double
+    Private _argumentValues() As Object
+    Private _minValue As Double
+    Private _maxValue As Double
+
+    Private _lowerBounds() As Double
+    Private _upperBounds() As Double
+    Private _medianValue As Double
+    Private _sortedValues() As Double
+    Private _rangeLow As Double
+    Private _rangeHigh As Double
+    Private _bandwidth As Double
+    Private _recordOffset As Integer
+    Private _labelPrefix As String
+    Private _sequenceNumber As Integer
+    Private _frameCount As Integer
+    Private _statusText As String
+
+    Private _errorText As String
+    Private _sortKeys() As Integer
+    Private _sortOrders() As Integer
+    Private _horizontalScale As Double
+    Private _verticalScale As Double
+    Private _scaleX2 As Double
+    Private _scaleY2 As Double
+    Private _shearValue As Double
+    Private _warpValue As Double
+    Private _lastIndex As Integer
+
+#End Region
+
+End Class
+End Namespace

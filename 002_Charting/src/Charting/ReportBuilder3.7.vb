@@ -1,0 +1,263 @@
+Option Strict Off
+Option Explicit On
+
+Namespace Charting
+Partial Friend NotInheritable Class ReportBuilder3
+
+	Private Sub BuildScatterPlot()
+
+		' The subset search runs on demand; any error text stops before a chart is built.
+		If CompletedFlag = 0 Then
+			RunSubsetSearch()
+			If Len(ErrorMessage) > 0 Then
+				Exit Sub
+			End If
+		End If
+		If ValidModelCount < 1 Then Exit Sub
+		Select Case _mode
+			Case 0
+				Header.PictureSizeFlag = 0
+			Case 1
+				Header.PictureSizeFlag = 1
+			Case Else
+				Header.PictureSizeFlag = 9
+		End Select
+
+		Dim SP As ChartStructures.SpInParmsType
+		SP.FormType = BRAVATRO.Enums._FormType.ScatPlotFrm1
+		SP.VariableLabels = FactorSeed
+
+		'Set up SPin fields:
+		SP.EditInteractive = CInt(_plotSeriesArray(_fontSize).Settings(0))
+		SP.Overlay = 0
+		SP.NumGroups = 1
+		' GroupName is used 1-based, so slot 0 stays unused.
+		ReDim SP.GroupName(SP.NumGroups)
+		SP.GroupName(1) = StringTable2.GetText(118774)
+
+		SP.Labels.XVar = Label & Format(_sampleCount, "")
+		SP.Labels.YVar = ColumnLabelPrefix & Format(_precision, "")
+		SP.DataLabelVar = 0
+
+		SP.Labels.X = SP.Labels.XVar
+		SP.Labels.Y = SP.Labels.YVar
+		SP.Labels.T = StringTable2.GetText(819645) & SP.Labels.Y & StringTable2.GetText(512479) & SP.Labels.X
+		SP.Labels.T1 = ""
+		SP.Labels.T2 = ""
+		SP.Labels.G = StringTable2.GetText(111116)
+		SP.OutMsg = StringTable2.GetText(533594) & SP.Labels.Y & StringTable2.GetText(512479) & SP.Labels.X
+
+		Dim d() As ChartStructures.PlotArrayType
+		With _plotSeriesArray(_gridSize)
+			SP.PlotSubType = .PlotSubType
+			SP.ShowRadiusPct = .ShowRadiusPct
+			SP.ShowAlpha = .ShowAlpha
+			SP.ShowNoInt = .ShowNoInt
+		End With
+		SP.NumRows = ModelCount
+		' d is sized for every model, but only flagged models are packed into 1.._markerStyle, and
+		' NumRows is then cut to that count.
+		ReDim d(SP.NumRows)
+		_markerStyle = 0
+		AppHelpers.Tick()
+		For _dimensionLimit = 1 To ModelCount
+			If ModelFlags(_dimensionLimit) = 1 Then
+				_markerStyle = _markerStyle + 1
+				With d(_markerStyle)
+					' The label keeps the original model number, since the packed position no
+					' longer matches it.
+					.Text = _dimensionLimit.ToString()
+					.W = 1.0#
+					.F = 1.0#
+					.Group = 1             'ONLY ONE GROUP
+					' X reads from the second half of each result row, Y from the first half.
+					.X = ResultMatrix(_dimensionLimit, HalfColumnCount + _sampleCount)
+					.Y = ResultMatrix(_dimensionLimit, _precision)
+				End With
+			End If
+		Next
+		AppHelpers.Tick()
+
+		If _markerStyle > 0 Then
+			SP.NumRows = _markerStyle
+			ChartHelpers.ShowScatterPlot(SP, d, _minSeries, _groupLabels, _plotSeriesArray(_gridSize).Settings(0), OutputPanel)
+		End If
+		AppHelpers.Tick()
+
+	End Sub
+
+	Private Sub FillGroupCells()
+
+		If (_yStart + _zStart) > 0 Then
+			If CompletedFlag = 0 Then
+				RunSubsetSearch()
+				If Len(ErrorMessage) > 0 Then
+					Exit Sub
+				End If
+			End If
+			RichTextHelper.AppendNote(OutputPanel.RichTextBox_Notes, Messages(4))
+			AppHelpers.Tick()
+			For ModelIndex = 1 To ModelCount
+				For Index = 1 To _zStart
+					' Indexes past HalfColumnCount are skipped; the second block reads its values
+					' at HalfColumnCount + Index.
+					If Index <= HalfColumnCount Then
+						If ModelFlags(ModelIndex) = 1 Then
+							ExportHelpers.ApplyBandOffset(ResultMatrix(ModelIndex, Index), ModelIndex, _factorBuffer(Index).Var.VarNo)
+						Else
+							' Models not flagged valid get an empty cell instead of a value.
+							ExportHelpers.ApplyBandText("", ModelIndex, _factorBuffer(Index).Var.VarNo)
+						End If
+					End If
+				Next
+				For Index = 1 To _yStart
+					If Index <= HalfColumnCount Then
+						If ModelFlags(ModelIndex) = 1 Then
+							ExportHelpers.ApplyBandOffset(ResultMatrix(ModelIndex, Index + HalfColumnCount), ModelIndex, _factorSet(Index).Var.VarNo)
+						Else
+							ExportHelpers.ApplyBandText("", ModelIndex, _factorSet(Index).Var.VarNo)
+						End If
+					End If
+				Next
+			Next
+			AppHelpers.Tick()
+		End If
+
+	End Sub
+
+	Private Sub BuildFactorLabels()
+
+		ReportSettings.LayoutSettings.CurrentCount = 0
+		Header.Ptt.Title = Messages(1)
+		Header.Ptt.Line1a = ColumnLabelPrefix & StringTable2.GetText(819676)
+		' Up to five factors are listed with separators; more are shortened to the first and last
+		' joined by a range text.
+		If OffsetRow <= 5 Then
+			For ColumnIndex2 = 1 To OffsetRow
+				_htmlHeader = StorageHelper.GetVariableDisplayName(Factors(ColumnIndex2), FactorSeed, 0)
+				Header.Ptt.Line1b = Header.Ptt.Line1b & _htmlHeader
+				If ColumnIndex2 < OffsetRow Then
+					Header.Ptt.Line1b = Header.Ptt.Line1b & StringTable2.GetText(280137)
+				End If
+			Next
+			_htmlHeader = ""
+		Else
+			_htmlFooter = StorageHelper.GetVariableDisplayName(Factors(1), FactorSeed, 0)
+			_reportTitle = StorageHelper.GetVariableDisplayName(Factors(OffsetRow), FactorSeed, 0)
+			Header.Ptt.Line1b = _htmlFooter & StringTable2.GetText(819697) & _reportTitle
+			_htmlFooter = ""
+			_reportTitle = ""
+		End If
+
+		Header.Ptt.Line2a = Label & StringTable2.GetText(819676)
+		AppHelpers.Tick()
+		If SecondBlockSize <= 5 Then
+			' Factors run in three consecutive blocks: 1..OffsetRow, then SecondBlockSize more,
+			' then the rest up to PredictorCount.
+			For ColumnIndex2 = OffsetRow + 1 To OffsetRow + SecondBlockSize
+				_htmlHeader = StorageHelper.GetVariableDisplayName(Factors(ColumnIndex2), FactorSeed, 0)
+				Header.Ptt.Line2b = Header.Ptt.Line2b & _htmlHeader
+				If ColumnIndex2 < OffsetRow + SecondBlockSize Then
+					Header.Ptt.Line2b = Header.Ptt.Line2b & StringTable2.GetText(280137)
+				End If
+			Next
+			_htmlHeader = ""
+		Else
+			_htmlFooter = StorageHelper.GetVariableDisplayName(Factors(OffsetRow + 1), FactorSeed, 0)
+			_reportTitle = StorageHelper.GetVariableDisplayName(Factors(SecondBlockSize + OffsetRow), FactorSeed, 0)
+			Header.Ptt.Line2b = _htmlFooter & StringTable2.GetText(819697) & _reportTitle
+			_htmlFooter = ""
+			_reportTitle = ""
+		End If
+
+		AppHelpers.Tick()
+		If MaxBlock > 0 Then
+			Header.Ptt.Line3a = StringTable2.GetText(819706)
+			If MaxBlock <= 5 Then
+				For ColumnIndex2 = SecondBlockSize + OffsetRow + 1 To PredictorCount
+					_htmlHeader = StorageHelper.GetVariableDisplayName(Factors(ColumnIndex2), FactorSeed, 0)
+					Header.Ptt.Line3b = Header.Ptt.Line3b & _htmlHeader
+					If ColumnIndex2 < PredictorCount Then
+						Header.Ptt.Line3b = Header.Ptt.Line3b & StringTable2.GetText(280137)
+					End If
+				Next
+				_htmlHeader = ""
+			Else
+				_htmlFooter = StorageHelper.GetVariableDisplayName(Factors(SecondBlockSize + OffsetRow + 1), FactorSeed, 0)
+				_reportTitle = StorageHelper.GetVariableDisplayName(Factors(PredictorCount), FactorSeed, 0)
+				Header.Ptt.Line3b = _htmlFooter & StringTable2.GetText(50052) & Messages(24) & StringTable2.GetText(50052) & _reportTitle
+				_htmlFooter = ""
+				_reportTitle = ""
+			End If
+		End If
+
+	End Sub
+
+	Private Sub ComputePlotGeometry()
+
+		AppHelpers.Tick()
+		_meanValue = _baseline * _varianceValue
+		If OffsetRow < SecondBlockSize Then
+			_plotWidth = CriterionLimit - MaxBlock - OffsetRow - 1
+		Else
+			_plotWidth = CriterionLimit - MaxBlock - SecondBlockSize - 1
+		End If
+		_minValueX = (Math.Abs(_baseline - _varianceValue) - 1) / 2
+		_rangeX = (_plotWidth - _baseline - 1) / 2
+		If _baseline < _varianceValue Then
+			_yScale = _baseline
+			_xScale = _varianceValue
+		Else
+			_yScale = _varianceValue
+			_xScale = _baseline
+		End If
+		_lowerBound = (_meanValue - 2) / 4
+		_upperBound = _plotWidth - (_baseline - _varianceValue + 1) / 2
+		_logLikelihood = _baseline * _baseline + _varianceValue * _varianceValue - 5
+		' When p² + q² - 5 is zero or negative the root is undefined, so s falls back to 1.
+		If _logLikelihood > 0 Then
+			' With p = _baseline and q = _varianceValue this is s = sqrt((p²q² - 4) / (p² + q² -
+			' 5)); for p = 2, q = 3 it gives sqrt(32 / 8) = 2.
+			_logLikelihood = Math.Sqrt((_meanValue * _meanValue - 4) / _logLikelihood)
+		Else
+			_logLikelihood = 1
+		End If
+		_marginLeft = _meanValue
+		_marginRight = _upperBound * _logLikelihood - 2 * _lowerBound
+		If _logLikelihood > 0 Then
+			If _scatterWidth > 0 Then
+				_offsetY = _scatterWidth ^ (1 / _logLikelihood)
+				' The statistic is (1 - L^(1/s)) / L^(1/s) times df2 / df1, with L =
+				' _scatterWidth, df1 = pq and df2 = _upperBound * s - 2 * _lowerBound.
+				_offsetY = (1 - _offsetY) / _offsetY * (_marginRight / _marginLeft)
+			ElseIf _scatterWidth = 0 Then
+				_offsetY = 0
+			Else
+				' A negative L has no real fractional power, so the statistic is zeroed and a
+				' message is kept in _separator.
+				_offsetY = 0
+				_separator = StringTable2.GetText(819834)
+			End If
+		Else
+			_offsetY = 0
+		End If
+		' A negative statistic or degrees of freedom are clamped to zero before the probability
+		' call.
+		If _offsetY < 0 Then
+			_offsetY = 0
+		End If
+		If _marginLeft < 0 Then
+			_marginLeft = 0
+		End If
+		If _marginRight < 0 Then
+			_marginRight = 0
+		End If
+		_marginBottom = _marginLeft
+		_tickSpacing = _marginRight
+		' One minus the cumulative F gives the upper-tail probability of the statistic.
+		_zoomLevel = 1 - MathHelper2.CumulativeF(_offsetY, _marginBottom, _tickSpacing)
+
+	End Sub
+
+End Class
+End Namespace

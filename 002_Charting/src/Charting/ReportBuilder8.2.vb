@@ -1,0 +1,186 @@
+Option Strict Off
+Option Explicit On
+
+Namespace Charting
+Partial Friend NotInheritable Class ReportBuilder8
+
+    Private Sub BuildReport()
+        ElementType.FirstSectionTitle = 1
+        ReportSettings.LayoutSettings.Indent = If(_footnoteFlag <> 0, 25, 8)
+        ElementType.TitleRuler = _rulers(1)
+        ReportPrinter.PrintReport(ElementType)
+        ReportPrinter.ApplyTabsToSelection(_rulers(5), ElementType)
+        ReportPrinter.SetPosition(ElementType, 1, 1)
+        ReportPrinter.WriteLabel(StringTable2.GetText(769593), StringTable2.GetText(769593), 0, ElementType)
+        PercentLabel = Format(100 * Ratio, StringTable2.GetText(824254)) & StringTable2.GetText(809012)
+        ReportPrinter.WriteCell("", 0, StringTable2.GetText(83975), 0, StringTable2.GetText(476727) & YLabel, 0, StringTable2.GetText(476798) & YLabel, 0, StringTable2.GetText(84038), 0, StringTable2.GetText(856447), 0, "", 0, ElementType)
+        ReportPrinter.WriteCell("", 0, StringTable2.GetText(856468), 0, StringTable2.GetText(752663), 0, StringTable2.GetText(752663), 0, StringTable2.GetText(856468), 0, StringTable2.GetText(856491) & PercentLabel, 0, "", 0, ElementType)
+        ReportPrinter.WriteCell(StringTable2.GetText(779954), 0, StringTable2.GetText(735577), 0, StringTable2.GetText(735577), 0, StringTable2.GetText(735577), 0, StringTable2.GetText(735577), 0, StringTable2.GetText(856506), 0, "", 0, ElementType)
+        ReportPrinter.SetPosition(ElementType, 0, 0)
+        ' Every bound in the table is shown as a percentage of this average, as (x / AverageLow +
+        ' 1) * 100. For example, -20 with an average of 100 prints as 80.
+        AverageLow = (Cells(1).Stats(1).Mean + Cells(2).Stats(2).Mean) / 2
+        ' When Index is nonzero the margins are percentages of AverageLow; for example, 25 with an
+        ' average of 40 gives 10. When it is zero they are used as absolute values.
+        If Index <> 0 Then
+            LowerMarginValue = AverageLow * (LowerMarginPercent / 100)
+            Baseline = AverageLow * (BottomPercent / 100)
+        Else : LowerMarginValue = LowerMarginPercent : Baseline = BottomPercent
+        End If
+        ' ReDim clears every slot, and row 2 overwrites all the slots it prints.
+        ReDim FormatArgs(7)
+        FormatArgs(1) = StringTable2.GetText(856531)
+        FormatArgs(2) = FormatHelpers.FormatNumber((Baseline / AverageLow + 1) * 100, FactorName)
+        FormatArgs(3) = FormatHelpers.FormatNumber((EndRange.Lower / AverageLow + 1) * 100, FactorName)
+        FormatArgs(4) = FormatHelpers.FormatNumber((EndRange.Upper / AverageLow + 1) * 100, FactorName)
+        FormatArgs(5) = FormatHelpers.FormatNumber((LowerMarginValue / AverageLow + 1) * 100, FactorName)
+        ' The row counts as significant only when the whole interval lies strictly inside
+        ' (Baseline, LowerMarginValue). FirstRow records this to choose the footnote wording.
+        If Baseline < EndRange.Lower And LowerMarginValue > EndRange.Upper Then
+            FormatArgs(6) = StringTable2.GetText(275725)
+            FirstRow = 1
+        Else : FormatArgs(6) = StringTable2.GetText(275732)
+            FirstRow = 0
+        End If
+        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, ElementType)
+        FormatArgs(1) = StringTable2.GetText(856558)
+        FormatArgs(2) = FormatHelpers.FormatNumber((Baseline / AverageLow + 1) * 100, FactorName)
+        FormatArgs(3) = FormatHelpers.FormatNumber((-Slack / AverageLow + 1) * 100, FactorName)
+        FormatArgs(4) = FormatHelpers.FormatNumber((Slack / AverageLow + 1) * 100, FactorName)
+        FormatArgs(5) = FormatHelpers.FormatNumber((LowerMarginValue / AverageLow + 1) * 100, FactorName)
+        ' This is the same inclusion test as the first row, with the interval fixed at ±Slack.
+        If Baseline < -Slack And LowerMarginValue > Slack Then
+            FormatArgs(6) = StringTable2.GetText(275725)
+            LastRow = 1
+        Else : FormatArgs(6) = StringTable2.GetText(275732)
+            LastRow = 0
+        End If
+        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, ElementType)
+        ' For example, 10 and 15 valid rows give (0.1 + 0.0667) / 4 = 0.0417.
+        Bias = (1 / Cells(1).Stats(1).validRowsCount + 1 / Cells(2).Stats(1).validRowsCount) / 4
+        ' This is the same expression as AverageLow.
+        Spread = (Cells(1).Stats(1).Mean + Cells(2).Stats(2).Mean) / 2
+        Curvature = (Cells(1).Stats(2).Mean + Cells(2).Stats(1).Mean) / 2
+        ' With 10 and 15 rows this gives 23 degrees of freedom. If the two counts sum to 2, Gamma,
+        ' Delta and Epsilon divide by zero.
+        Increment = Cells(1).Stats(1).validRowsCount + Cells(2).Stats(1).validRowsCount - 2
+        Gamma = (Cells(1).Stats(1).SumSqX + Cells(2).Stats(1).SumSqY) / Increment
+        Delta = (Cells(2).Stats(1).SumSqY + Cells(1).Stats(1).SumSqX) / Increment
+        Epsilon = (Cells(2).Stats(1).SumXY + Cells(1).Stats(1).SumXY) / Increment
+        Zeta = MathHelper2.TInverse(1 - Ratio, Increment)
+        Smoothing = Spread / Math.Sqrt(Bias * Gamma)
+        Exponent = Curvature / Math.Sqrt(Bias * Delta)
+        ReDim FormatArgs(7)
+        FormatArgs(1) = StringTable2.GetText(856585)
+        FormatArgs(2) = FormatHelpers.FormatNumber((Baseline / AverageLow + 1) * 100, FactorName)
+        FormatArgs(5) = FormatHelpers.FormatNumber((LowerMarginValue / AverageLow + 1) * 100, FactorName)
+        ' This row is filled only when both Spread and Curvature exceed their critical t values.
+        ' Otherwise slots 3, 4 and 6 stay Nothing from the ReDim, so those cells print blank.
+        ' Precision, Spacing and Rho then keep whatever they held before.
+        If Zeta < Smoothing And Zeta < Exponent Then
+            Quota = Bias * Zeta * Zeta
+            ' When Zeta is non-negative, the guard above makes Spread positive with Spread^2 >
+            ' Quota*Gamma. MinX is then positive, so Spacing is the smaller root.
+            MinX = Spread * Spread - Quota * Gamma
+            MaxX = Quota * Epsilon - Spread * Curvature
+            MaxY = Curvature * Curvature - Quota * Delta
+            ' MinX is the divisor for both roots, so a zero value leaves the row blank instead of
+            ' dividing by zero.
+            If MinX <> 0 Then
+                ' The limits are the roots of MinX*r^2 + 2*MaxX*r + MaxY = 0. Abs keeps the square
+                ' root real, so a negative discriminant is used by its magnitude. Spacing and Rho
+                ' are ratios (1.0 = equal), which is why they are printed as value*100 without the
+                ' AverageLow scaling.
+                Spacing = (-MaxX - Math.Sqrt(Math.Abs(MaxX * MaxX - MinX * MaxY))) / MinX
+                Rho = (-MaxX + Math.Sqrt(Math.Abs(MaxX * MaxX - MinX * MaxY))) / MinX
+                FormatArgs(3) = FormatHelpers.FormatNumber(Spacing * 100, FactorName)
+                FormatArgs(4) = FormatHelpers.FormatNumber(Rho * 100, FactorName)
+                ' Baseline and LowerMarginValue are turned into ratios here to match Spacing and
+                ' Rho. For example, Baseline -20 with AverageLow 100 gives 0.8.
+                If Baseline / AverageLow + 1 < Spacing And LowerMarginValue / AverageLow + 1 > Rho Then
+                    FormatArgs(6) = StringTable2.GetText(275725)
+                    Precision = 1
+                Else : FormatArgs(6) = StringTable2.GetText(275732)
+                    Precision = 0
+                End If
+            End If
+        End If
+        ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, ElementType)
+        ' Footnotes need both groups to have rows and footnotes to be enabled. This is the same
+        ' flag that widened the indent at the start.
+        If Cells(1).Total.validRowsCount > 0 And Cells(2).Total.validRowsCount > 0 And _footnoteFlag <> 0 Then
+            ReDim _footnotes(1)
+            _footnotes(1) = StringTable2.GetText(856614)
+            ' The three footnotes differ only in this second template piece and in the interval
+            ' inserted below.
+            _footnotes(1) = _footnotes(1) & StringTable2.GetText(856735)
+            _footnotes(1) = _footnotes(1) & StringTable2.GetText(856897)
+            _footnotes(1) = _footnotes(1) & StringTable2.GetText(856988)
+            _footnotes(1) = _footnotes(1) & StringTable2.GetText(857154)
+            ' The flag from the matching table row picks the wording for the two fields that
+            ' depend on significance.
+            If FirstRow = 1 Then
+                _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(533943), StringTable2.GetText(857300), StringTable2.GetText(5584))
+                _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(534082), StringTable2.GetText(857329), StringTable2.GetText(5584))
+            Else : _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(533943), StringTable2.GetText(857352), StringTable2.GetText(5584))
+                _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(534082), StringTable2.GetText(857401), StringTable2.GetText(5584))
+            End If
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857432), CStr(Cells(1).Total.validRowsCount), StringTable2.GetText(5584))
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857441), CStr(Cells(2).Total.validRowsCount), StringTable2.GetText(5584))
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(533850), FormatHelpers.FormatNumber(Ratio, GroupName), "")
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857450), FormatHelpers.FormatNumber((EndRange.Lower / AverageLow + 1) * 100, FactorName), "")
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857459), FormatHelpers.FormatNumber((EndRange.Upper / AverageLow + 1) * 100, FactorName), "")
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(795392), FormatHelpers.FormatNumber((Baseline / AverageLow + 1) * 100, FactorName), "")
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857468), FormatHelpers.FormatNumber((LowerMarginValue / AverageLow + 1) * 100, FactorName), "")
+            ' Only the first footnote section carries a heading; the later ones pass an empty
+            ' title.
+            RulerReport2.WriteTitleSection(0, StringTable2.GetText(857477), 0, 7, _footnotes, 1, 1, _rulers(1), "", ElementType)
+            ReportPrinter.Commit(ElementType)
+            _footnotes(1) = StringTable2.GetText(856614)
+            _footnotes(1) = _footnotes(1) & StringTable2.GetText(857546)
+            _footnotes(1) = _footnotes(1) & StringTable2.GetText(856897)
+            _footnotes(1) = _footnotes(1) & StringTable2.GetText(856988)
+            _footnotes(1) = _footnotes(1) & StringTable2.GetText(857154)
+            If LastRow = 1 Then
+                _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(533943), StringTable2.GetText(857300), StringTable2.GetText(5584))
+                _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(534082), StringTable2.GetText(857329), StringTable2.GetText(5584))
+            Else : _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(533943), StringTable2.GetText(857352), StringTable2.GetText(5584))
+                _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(534082), StringTable2.GetText(857401), StringTable2.GetText(5584))
+            End If
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857432), CStr(Cells(1).Total.validRowsCount), StringTable2.GetText(5584))
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857441), CStr(Cells(2).Total.validRowsCount), StringTable2.GetText(5584))
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(533850), FormatHelpers.FormatNumber(Ratio, GroupName), "")
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857450), FormatHelpers.FormatNumber((-Slack / AverageLow + 1) * 100, FactorName), "")
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857459), FormatHelpers.FormatNumber((Slack / AverageLow + 1) * 100, FactorName), "")
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(795392), FormatHelpers.FormatNumber((Baseline / AverageLow + 1) * 100, FactorName), "")
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857468), FormatHelpers.FormatNumber((LowerMarginValue / AverageLow + 1) * 100, FactorName), "")
+            RulerReport2.WriteTitleSection(0, "", 0, 7, _footnotes, 1, 1, _rulers(1), "", ElementType)
+            ReportPrinter.Commit(ElementType)
+            _footnotes(1) = StringTable2.GetText(856614)
+            _footnotes(1) = _footnotes(1) & StringTable2.GetText(857704)
+            _footnotes(1) = _footnotes(1) & StringTable2.GetText(856897)
+            _footnotes(1) = _footnotes(1) & StringTable2.GetText(856988)
+            _footnotes(1) = _footnotes(1) & StringTable2.GetText(857154)
+            If Precision = 1 Then
+                _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(533943), StringTable2.GetText(857300), StringTable2.GetText(5584))
+                _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(534082), StringTable2.GetText(857329), StringTable2.GetText(5584))
+            Else : _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(533943), StringTable2.GetText(857352), StringTable2.GetText(5584))
+                _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(534082), StringTable2.GetText(857401), StringTable2.GetText(5584))
+            End If
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857432), CStr(Cells(1).Total.validRowsCount), StringTable2.GetText(5584))
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857441), CStr(Cells(2).Total.validRowsCount), StringTable2.GetText(5584))
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(533850), FormatHelpers.FormatNumber(Ratio, GroupName), "")
+            ' These are the ratio limits from the third row, so they use value*100 like the table
+            ' cells.
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857450), FormatHelpers.FormatNumber(Spacing * 100, FactorName), "")
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857459), FormatHelpers.FormatNumber(Rho * 100, FactorName), "")
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(795392), FormatHelpers.FormatNumber((Baseline / AverageLow + 1) * 100, FactorName), "")
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857468), FormatHelpers.FormatNumber((LowerMarginValue / AverageLow + 1) * 100, FactorName), "")
+            RulerReport2.WriteTitleSection(0, "", 0, 7, _footnotes, 1, 1, _rulers(1), "", ElementType)
+        End If
+        ' This runs whether or not footnotes were written, so the table is always committed.
+        ReportPrinter.Commit(ElementType)
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,316 @@
+Imports System.Drawing.Printing
+Imports System.Reflection
+Imports System.Resources
+Imports TXTextControl
+
+Namespace Charting
+Partial Module ReportPrinter
+
+    Function OpenOutputForm(ByVal d As Boolean) As Integer
+        Dim e As Boolean = False
+        Dim g As Boolean = True
+        Dim h As Integer = 1
+        Dim i As Integer
+        ' Slots run from 1 to MaxOutputForms and slot 0 is never used, so a result of 0 means no
+        ' slot was free.
+        For j As Integer = h To MaxOutputForms
+            If OutputForms(j) Is Nothing Then
+                i = j
+                g = False
+                Exit For
+            End If
+        Next
+        If g Then
+            Dim k = MsgBox(StringTable2.GetText(508371), MsgBoxStyle.Exclamation, StringTable2.GetText(508607))
+            ' Exit Function leaves the Integer result at 0.
+            Exit Function
+        End If
+        OutputForms(i) = New BRAVATRO.OutputFrm(DpiScaler.SizeMode.Normal, i)
+        With OutputForms(i)
+            .StartOutputFrm()
+            .ProcNotRunning = True
+            If d Then
+                e = .FileOpen("", False)
+                ' If the file does not open, the new form is disposed, yet i is still returned.
+                If e Then
+                    .ShowOutputFrm()
+                    ConfigureOutputForm(OutputForms(i))
+                Else
+                    .Hide()
+                    .Close()
+                    .Dispose()
+                End If
+            Else
+                .ShowOutputFrm()
+                ConfigureOutputForm(OutputForms(i))
+            End If
+        End With
+        Return i
+    End Function
+
+    Sub GetDivideFactors(ByVal d As Integer, ByRef e As Double, ByRef g As Double)
+        If d = 0 Then
+            Select Case PaperType
+                Case ReportPrinter.ViewKind.Draft
+                    If PageOrientation = ReportPrinter.Orientation2.Portrait Then
+                        e = 0.1 * PlatformFlags.ScaleFactor
+                        g = 0.151136 * PlatformFlags.ScaleFactor
+                    Else
+                        e = 0.15644 * PlatformFlags.ScaleFactor
+                        g = 0.09375 * PlatformFlags.ScaleFactor
+                    End If
+                Case ViewKind.PageLayout
+                    If PageOrientation = ReportPrinter.Orientation2.Portrait Then
+                        e = 0.097 * PlatformFlags.ScaleFactor
+                        g = 0.126307 * PlatformFlags.ScaleFactor
+                    Else
+                        e = 0.130739 * PlatformFlags.ScaleFactor
+                        g = 0.091544 * PlatformFlags.ScaleFactor
+                    End If
+                Case Else
+                    If PageOrientation = ReportPrinter.Orientation2.Portrait Then
+                        e = 0.1 * PlatformFlags.ScaleFactor
+                        g = 0.12 * PlatformFlags.ScaleFactor
+                    Else
+                        e = 0.122917 * PlatformFlags.ScaleFactor
+                        g = 0.1 * PlatformFlags.ScaleFactor
+                    End If
+            End Select
+        Else
+            ' When d is nonzero only e is assigned, and g keeps whatever value the caller passed
+            ' in.
+            Select Case PaperType
+                Case ReportPrinter.ViewKind.Draft
+                    If PageOrientation = ReportPrinter.Orientation2.Portrait Then
+                        e = 0.086 * PlatformFlags.ScaleFactor
+                    Else
+                        e = 0.14 * PlatformFlags.ScaleFactor
+                    End If
+                Case ViewKind.PageLayout
+                    If PageOrientation = ReportPrinter.Orientation2.Portrait Then
+                        e = 0.083 * PlatformFlags.ScaleFactor
+                    Else
+                        e = 0.117 * PlatformFlags.ScaleFactor
+                    End If
+                Case Else
+                    If PageOrientation = ReportPrinter.Orientation2.Portrait Then
+                        e = 0.086 * PlatformFlags.ScaleFactor
+                    Else
+                        e = 0.11 * PlatformFlags.ScaleFactor
+                    End If
+            End Select
+        End If
+    End Sub
+
+    Sub ConfigureOutputForm(ByRef d As BRAVATRO.OutputFrm)
+        Dim e As System.Drawing.Font
+        Dim g As ChartStructures.FontType
+        Dim h As Double
+
+        With d
+            ApplyPageSetup(.textControl1)
+            With d.textControl1
+                If d Is EditorHost Then
+                    If ReverseOrder = 0 Then
+                        ' With ReverseOrder at 0 the line limit is set very high and TwipsPerPoint
+                        ' is zeroed.
+                        LayoutSettings.MaxCount = 21474836
+                        LayoutSettings.TwipsPerPoint = 0
+                    Else
+                        If PageOrientation = ReportPrinter.Orientation2.Portrait Then
+                            ' A PageLayout portrait page with any header set has a usable height
+                            ' of (1170 - 30 - 50) / 100 = 10.9.
+                            h = (.PageSize.Height - .PageMargins.Top - .PageMargins.Bottom) / 100
+                        Else
+                            ' Landscape takes the width but still subtracts the top and bottom
+                            ' margins.
+                            h = (.PageSize.Width - .PageMargins.Top - .PageMargins.Bottom) / 100
+                        End If
+
+                        g.Deserialize(TitleFont)
+                        e = New System.Drawing.Font(g.FontName, g.Size, FontStyle.Bold, GraphicsUnit.Point)
+                        LayoutSettings.TwipsPerPoint = 1 / AppHelpers.ToPageUnits(e.Height)
+                        ' Each five-point band of title size shrinks the factor by one more point,
+                        ' so size 18 gives a factor times 16/18. Sizes below 11 are left unscaled,
+                        ' and so are fractional sizes between bands such as 15.5.
+                        If e.Size >= 11 And e.Size <= 15 Then
+                            LayoutSettings.TwipsPerPoint = LayoutSettings.TwipsPerPoint * ((e.Size - 1) / e.Size)
+                        ElseIf e.Size >= 16 And e.Size <= 20 Then
+                            LayoutSettings.TwipsPerPoint = LayoutSettings.TwipsPerPoint * ((e.Size - 2) / e.Size)
+                        ElseIf e.Size >= 21 And e.Size <= 25 Then
+                            LayoutSettings.TwipsPerPoint = LayoutSettings.TwipsPerPoint * ((e.Size - 3) / e.Size)
+                        ElseIf e.Size >= 26 Then
+                            LayoutSettings.TwipsPerPoint = LayoutSettings.TwipsPerPoint * ((e.Size - 4) / e.Size)
+                        End If
+                        ' CInt rounds to nearest with halves to even, so h = 10.9 and
+                        ' TwipsPerPoint = 5 give CInt(53.5) = 54, before LineOffset is added.
+                        LayoutSettings.MaxCount = CInt(h * LayoutSettings.TwipsPerPoint - 1)
+                        LayoutSettings.MaxCount = LayoutSettings.MaxCount + LineOffset
+                    End If
+                    LayoutSettings.CurrentCount = 0
+                End If
+                ' The divide factors read the paper type and orientation, so this call follows the
+                ' page setup above.
+                GetDivideFactors(d.ViewMode, d.WidthDivide, d.HeightDivide)
+
+                ' The flag is cleared after refitting, so the fit runs once per format change.
+                If d.PageFormatChanged Then
+                    d.SetPageFitState(d.PageFit, True)
+                    d.PageFormatChanged = False
+                End If
+            End With
+        End With
+    End Sub
+
+    Sub ApplyPageSetup(ByRef d As TXTextControl.TextControl, Optional ByVal e As Boolean = True)
+
+        With d
+            Select Case PaperType
+                Case ViewKind.PageLayout
+                    ' Sizes are given in portrait form, and orientation is applied separately
+                    ' through Landscape.
+                    .PageSize = New PageSize(830, 1170)
+                Case ViewKind.Draft
+                    .PageSize = New PageSize(850, 1400)
+                Case Else
+                    .PageSize = New PageSize(850, 1100)
+            End Select
+            If PageOrientation = ReportPrinter.Orientation2.Landscape Then
+                .Landscape = True
+            Else
+                .Landscape = False
+            End If
+
+            If e Then
+                .PageMargins.Left = 75
+                .PageMargins.Right = 10
+                .PageMargins.Bottom = 50
+                ' A top margin of 30 is used only when some header is set and ReverseOrder is
+                ' nonzero.
+                If (HeaderLeft = 0 And HeaderCenter = 0 And HeaderRight = 0) Or ReverseOrder = 0 Then
+                    .PageMargins.Top = 50
+                Else
+                    .PageMargins.Top = 30
+                End If
+            Else
+                ' Uniform margins of 50 are used here regardless of header settings.
+                .PageMargins = New PageMargins(50, 50, 50, 50)
+            End If
+        End With
+
+    End Sub
+
+    Sub ResetOutputForm(ByRef d As PlotData.HeType)
+        With EditorHost
+            .ProcNotRunning = False
+            ProcedureForm.ProcNotRunning = False
+            .textControl1.AllowUndo = False
+            .PageLabel().Visible = False
+            .OutlineTree().Visible = False
+            If SelectionCache.AppendMode = 0 Then
+                .textControl1.SelectAll()
+                .textControl1.Selection.Text = ""
+                .textControl1.Selection.Bold = False
+                .OutlineTree().Nodes.Clear()
+                .textControl1.SendToBack()
+                .DocumentPanel().Dock = DockStyle.Fill
+            Else
+                ' In append mode the window is cleared only once. ClearState 1 clears it and moves
+                ' to 2, so later runs append.
+                If SelectionCache.ClearState = 1 Then
+                    .textControl1.SelectAll()
+                    .textControl1.Selection.Text = ""
+                    .textControl1.Selection.Bold = False
+                    .OutlineTree().Nodes.Clear()
+                    .textControl1.SendToBack()
+                    .DocumentPanel().Dock = DockStyle.Fill
+                    SelectionCache.ClearState = 2
+                End If
+            End If
+            LayoutSettings.SectionCount = 0
+            d.FirstTopTitle = 1
+            d.FirstSectionTitle = 1
+            .Enabled = False
+            ProcedureForm.Enabled = False
+            ' Layout stays suspended and both forms stay disabled until RefreshPageStatus resumes
+            ' them, so the two calls go in pairs.
+            .textControl1.SuspendLayout()
+            ' OutputReady stays False until RefreshPageStatus finishes.
+            OutputReady = False
+            RunTimeStamp = DateTime.Now.ToString
+        End With
+    End Sub
+
+    Sub RefreshPageStatus(Optional ByVal d As Boolean = True)
+        With EditorHost
+            Dim e = .textControl1.ViewMode
+            Try
+                ' The last page is found in Draft view. Errors are swallowed, and the caller's
+                ' view mode is restored either way.
+                .textControl1.ViewMode = ViewMode.Draft
+                Dim g As Page = .textControl1.GetPages().Item(.textControl1.GetPages().Count)
+                ' An empty trailing page is removed by deleting the two characters just before its
+                ' start.
+                If g.Length = 0 Then
+                    .textControl1.Select(g.Start - 2, 2)
+                    .textControl1.Selection.Text = ""
+                End If
+            Catch ex As Exception
+            End Try
+            .textControl1.ViewMode = e
+            .Enabled = True
+            ProcedureForm.Enabled = True
+            .PageLabel().Visible = True
+            .OutlineTree().Visible = True
+            .ProcNotRunning = True
+            ProcedureForm.ProcNotRunning = True
+            .textControl1.ResumeLayout()
+            .textControl1.BringToFront()
+            Dim h = .textControl1.Focus()
+            ' Only a non-append run moves the caret to the top.
+            If SelectionCache.AppendMode = 0 Then .textControl1.InputPosition = New InputPosition(0)
+            .PageLabel().Text = StringTable2.GetText(389649) & .textControl1.InputPosition.Page & StringTable2.GetText(268544) & .textControl1.Pages
+            Application.DoEvents()
+            If RestoreView Then
+                .ApplySizeMode(DpiScaler.SizeMode.Fitted)
+            End If
+            .textControl1.AllowUndo = True
+            If d Then
+                ' HideOutput suppresses showing even when d asks for it.
+                If Not HideOutput Then .ShowOutputFrm()
+            End If
+            ' OutputReady is set last, after layout resumes and the window is shown.
+            OutputReady = True
+        End With
+    End Sub
+
+    Dim _sectionNames() As String
+    Sub BuildSectionNames(ByRef d As Integer, ByRef e As Integer, ByRef g() As PlotData.SectionListType, ByRef h() As String)
+        Dim i As Integer
+        Dim j As Integer
+        Dim k As Integer
+        ' With no entries the previous list is kept unchanged.
+        If e < 1 Then Exit Sub
+        ' Names are kept distinct, in first-seen order, from index 1. For example A, B, A, C
+        ' yields A, B, C with upper bound 3.
+        ReDim _sectionNames(e)
+        i = 1
+        _sectionNames(1) = h(g(1).SectionId)
+        For j = 2 To e
+            k = 0
+            For j1 As Integer = 1 To i
+                If _sectionNames(j1) = h(g(j).SectionId) Then
+                    k = j1
+                    Exit For
+                End If
+            Next
+            If k = 0 Then
+                i = i + 1
+                _sectionNames(i) = h(g(j).SectionId)
+            End If
+        Next
+        ReDim Preserve _sectionNames(i)
+    End Sub
+
+End Module
+End Namespace

@@ -1,0 +1,298 @@
+Namespace Charting
+Partial Friend NotInheritable Class ReportTableBuilder
+
+#Region "Local Variables"
+
+
+#End Region
+
+#Region "Analysis"
+
+   Private Sub ComputeCodes()
+
+      ' With one value, the base factor count is the one solved in ValidateParameters. Otherwise
+      ' every factor is a base factor, Index becomes 0 and no generators are sought.
+      If ValueCount = 1 Then
+         Total = SubtotalCount
+      Else
+         Total = DefaultMaxLength
+      End If
+
+      Index = DefaultMaxLength - Total
+      ' Number of effects from Total base factors, e.g. 3 factors give 2^3 - 1 = 7.
+      ItemCount = 2 ^ Total - 1
+
+      '**********************************************************************************
+      '  FINALLY, we come to the fun part -- generate all of the possible combinations
+      '  of 1 and -1 for the individual factors. The number of combinations is NC.
+      '**********************************************************************************
+
+      ReDim ColumnNames(ItemCount + 1)
+      _charIndex = 0
+      LastRank = 0
+      ColumnNames(0) = StringTable2.GetText(50052)
+      ' Each new letter is appended to every earlier label, so k letters give 2^k - 1 labels (A,
+      ' B, AB, C, AC, BC, ABC). The count lands exactly on ItemCount.
+      Do
+         If LastRank Mod 20 = 0 Then
+            AppHelpers.Tick()
+         End If
+
+         LastRank = LastRank + 1
+         GroupLabel = Chr(_charIndex + 65)
+         ColumnNames(LastRank) = GroupLabel
+
+         For MaxRank = 1 To LastRank - 1
+            LastRank = LastRank + 1
+            ColumnNames(LastRank) = ColumnNames(MaxRank) & GroupLabel
+         Next MaxRank
+         _charIndex = _charIndex + 1
+
+      Loop Until LastRank >= ItemCount
+
+      ReDim Xs(_sampleCount)
+      ReDim Categories(Index)
+      ReDim Keys(Index)
+      ReDim Ys(LastIndex)
+      ReDim Zs(ItemCount)
+      ReDim Widths(DefaultMaxLength)
+      ReDim Groups(ItemCount)
+
+      If Level > 1 Then
+         BuildDesignMatrix(LastVisible, Counts)
+      End If
+
+      ReDim Covariance(_sampleCount, ItemCount)
+
+      For LastRank = 1 To _sampleCount
+         If LastRank Mod 10 = 0 Then
+            AppHelpers.Tick()
+         End If
+
+         ' Random weights reduce each ±1 column to one number, so columns that are equal or
+         ' opposite give sums of equal magnitude.
+         Xs(LastRank) = RandomSource.NextDouble()
+
+         For FirstRank = 1 To ItemCount
+            MaxRank = 1
+            MinRank = Len(ColumnNames(FirstRank))
+            For _charIndex = 1 To MinRank
+               ' Maps a letter to its factor column, with "A" as column 1.
+               CurrentRank = Asc(Mid(ColumnNames(FirstRank), _charIndex, 1)) - 64
+               If _signMatrix(LastRank, CurrentRank) = -1 Then
+                  MaxRank = -MaxRank
+               End If
+            Next _charIndex
+            ' The effect's sign is the product of its factors' signs, flipping once for each -1
+            ' factor.
+            Covariance(LastRank, FirstRank) = MaxRank
+            Zs(FirstRank) = Zs(FirstRank) + MaxRank * Xs(LastRank)
+         Next FirstRank
+
+         For _charIndex = 1 To DefaultMaxLength
+            Widths(_charIndex) = Widths(_charIndex) + Xs(LastRank) * _signMatrix(LastRank, _charIndex)
+         Next _charIndex
+
+         If Level > 1 Then
+            For _charIndex = 1 To LastIndex
+               MaxRank = Counts(Ends(LastRank), _charIndex)
+               Ys(_charIndex) = Ys(_charIndex) + MaxRank * Xs(LastRank)
+            Next _charIndex
+         End If
+
+      Next LastRank
+
+      '************************************************
+      '  Now, we can get the processing rolling.
+      '  Check the Highest Order effects first.
+      '************************************************
+
+      For Page = 1 To Index
+         _charIndex = Page + Total
+         For FirstRank = 1 To ItemCount
+            ' Exact comparison works because both sums add the same products in the same run
+            ' order, and a negated column gives the exact negation. A match means the extra factor
+            ' is aliased with that effect. Keys gets the effect label followed by the factor's
+            ' letter, e.g. ABC and the fourth factor give ABCD.
+            If Math.Abs(Zs(FirstRank)) = Math.Abs(Widths(_charIndex)) Then
+               Keys(Page) = ColumnNames(FirstRank) & Chr(_charIndex + 64)
+               ' Forces the loop to end. After Next the counter is ItemCount + 11, while no match
+               ' leaves it at ItemCount + 1, which the check below treats as failure.
+               FirstRank = ItemCount + 10
+            End If
+         Next FirstRank
+         If FirstRank < ItemCount + 10 Then
+            DataSetName = StringTable2.GetText(909661)
+            Exit Sub
+         End If
+      Next Page
+
+      Caption = ""
+
+      '************************************************
+      '   Find the Sums Of Squares Error Terms For The Run Terms.
+      '   Now, we can calculate the sum of squares for each of
+      '   the columns of the design matrix. 
+      '************************************************
+
+      If Level > 1 Then
+         ReDim CorrelationMatrix(_sampleCount, _sampleCount)
+         ReDim Lows(LastIndex)
+
+         'Calculate S for each Factor.
+
+         For LastRank = 1 To _sampleCount
+            If LastRank Mod 10 = 0 Then
+               AppHelpers.Tick()
+               RichTextHelper.AppendNote(Panel.RichTextBox_Notes, StringTable2.GetText(909752) & LastRank)
+            End If
+            For FirstRank = 1 To LastIndex
+               ' Sum of squares of each run-term column, used to normalise the projection below.
+               Lows(FirstRank) = Lows(FirstRank) + (Counts(Ends(LastRank), FirstRank)) ^ 2
+            Next FirstRank
+         Next LastRank
+
+         'Calculate the Sum of Squares Error Entries.
+
+         For LastRank = 1 To _sampleCount
+            If LastRank Mod 2 = 0 Then
+               AppHelpers.Tick()
+               RichTextHelper.AppendNote(Panel.RichTextBox_Notes, StringTable2.GetText(909785) & LastRank)
+            End If
+            For Depth = 1 To _sampleCount
+               For FirstRank = 1 To LastIndex
+                  ' Builds the projection onto the run-term columns as the sum over columns of c_i
+                  ' * c_j / S.
+                  CorrelationMatrix(LastRank, Depth) = CorrelationMatrix(LastRank, Depth) + (CDbl(Counts(Ends(LastRank), FirstRank)) * Counts(Ends(Depth), FirstRank)) / Lows(FirstRank)
+               Next FirstRank
+            Next Depth
+         Next LastRank
+
+         '************************************************
+         '   Find the Sums Of Squares Error Terms For The Intercept
+         '   And Run Terms. System Process Step 3.
+         '************************************************
+
+         ReDim Groups(ItemCount)
+         ReDim Indices(ItemCount)
+         FirstIndex = 0
+         For FirstRank = 1 To ItemCount
+            AppHelpers.Tick()
+            RichTextHelper.AppendNote(Panel.RichTextBox_Notes, StringTable2.GetText(909818) & FirstRank & StringTable2.GetText(268544) & ItemCount)
+            Weight = 0
+            For LastRank = 1 To _sampleCount
+               For Depth = 1 To _sampleCount
+                  ' Weight is the effect's sign column multiplied on both sides by that
+                  ' projection, so it measures how much of the effect lies in the run terms.
+                  Weight = Weight + Covariance(LastRank, FirstRank) * Covariance(Depth, FirstRank) * CorrelationMatrix(LastRank, Depth)
+               Next Depth
+            Next LastRank
+            ' Groups lists passing effects in positions 1 to FirstIndex, and Indices flags them by
+            ' effect number.
+            If Weight > ReportSettings.Tolerance Then
+               FirstIndex = FirstIndex + 1
+               Groups(FirstIndex) = FirstRank
+               Indices(FirstRank) = 1
+            End If
+         Next FirstRank
+      End If
+
+   End Sub
+
+#End Region
+
+#Region "Helper"
+   Private Sub CollectUniqueCodes()
+
+      '************************************************
+      '  Find All Second-Order Models With An Intercept Term
+      '  Of 0 (Zero).
+      '  System Process Step 5.1
+      '************************************************
+      Gap = 2 ^ Index - 1
+      ' Index generators give at most 2^Index - 1 distinct words, and the duplicate check below
+      ' keeps ItemLimit within that.
+      ReDim Categories(Gap)
+      ItemLimit = 0
+
+      'ACCUMULATE EACH PREVIOUS TERM
+
+      For FirstRank = 1 To Index
+         If FirstRank Mod 20 = 0 Then
+            AppHelpers.Tick()
+         End If
+         ItemLimit = ItemLimit + 1
+         Categories(ItemLimit) = Keys(FirstRank)
+
+         If ItemLimit > 1 Then
+
+            ' Anchor is fixed before words are added, so only words present before this generator
+            ' are combined with it.
+            Anchor = ItemLimit - 1
+
+            For HistogramBins = 1 To Anchor
+               'ADD COMPLETION TO SECOND-ORDER MODEL TERM
+               CandidateWord = Categories(HistogramBins) & Keys(FirstRank)
+               Call RotationEncoder.EncodeInPlace(CandidateWord)
+               'CHECK FOR MODEL TERM OCCURRING MORE THAN ONCE
+               TickCount = 0   'EQUALS 0 IF UNIQUE
+               For LabelRotation = 1 To ItemLimit
+                  If Categories(LabelRotation) = CandidateWord Then
+                     TickCount = 1
+                     LabelRotation = ItemLimit
+                  End If
+               Next LabelRotation
+               'FORM NEW SYSTEM
+               If TickCount = 0 Then
+                  ItemLimit = ItemLimit + 1
+                  Categories(ItemLimit) = CandidateWord
+               End If
+            Next HistogramBins
+
+         End If
+      Next FirstRank
+
+   End Sub
+
+#End Region
+
+#Region "Validation"
+   Private Sub ValidateParameters()
+
+      'Solve For NG
+
+      SubtotalCount = 0
+      ' Solves 2^NG = runs per value. For example, 32 runs with 2 values give 16, so NG is 4. A
+      ' ratio that is not a power of two never matches.
+      For _charIndex = 0 To DefaultMaxLength + LastVisible
+         If 2.0 ^ _charIndex = _sampleCount / ValueCount Then
+            SubtotalCount = _charIndex
+            ' Ends the search at the first matching power.
+            _charIndex = DefaultMaxLength + LastVisible
+         End If
+      Next _charIndex
+
+      ' A ratio of 1 also leaves 0 and is rejected here. Each check sets only the first failing
+      ' message and returns.
+      If SubtotalCount = 0 Then
+         DataSetName = StringTable2.GetText(909851)
+         Exit Sub
+      End If
+
+      If ItemHeight = 1 Then
+         DataSetName = StringTable2.GetText(909928)
+         Exit Sub
+      End If
+
+      If Horizon > 0 Then
+         If LastVisible = 0 Then
+            DataSetName = StringTable2.GetText(910019)
+            Exit Sub
+         End If
+      End If
+
+   End Sub
+#End Region
+
+End Class
+End Namespace

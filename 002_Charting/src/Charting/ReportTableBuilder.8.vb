@@ -1,0 +1,119 @@
+Option Strict Off
+Option Explicit On
+
+Namespace Charting
+Partial Friend NotInheritable Class ReportTableBuilder
+
+    Private Sub BuildReport()
+        ' local statistics
+        ReportSettings.LayoutSettings.ReportStyle = 12 + ItemLimit
+        ' output variables
+        ReportPrinter.PrintReport(Chart)
+        ReportPrinter.SetPosition(Chart, 1, 1)
+        ReportPrinter.ApplyTabsToSelection(_rulers(2), Chart)
+        Chart.FirstSectionTitle = 1
+        ' set sections
+        ReportPrinter.WriteTitle(_labels(7), 0, Chart)
+        ReportPrinter.AddSection(1, 7, _sectionIndex, Sections)
+        ReportPrinter.SetPosition(Chart, 0, 0)
+        ' numbers
+        Caption2 = Trim(CStr(ValueCount)) + StringTable2.GetText(175667) + CStr(2 ^ Index) + StringTable2.GetText(910619) + CStr(DefaultMaxLength) + StringTable2.GetText(910652)
+        ' A single level skips the per-level figures, so the division below runs only when Level
+        ' is not 1.
+        If Level = 1 Then
+            Caption2 = Caption2 + StringTable2.GetText(172067)
+        Else
+            ' The "/" operator on Integers gives a Double, so the per-level count can be
+            ' fractional: 50 samples, Level 2 and ValueCount 8 print 3.125. Level and ValueCount
+            ' must be nonzero for a finite figure.
+            Caption2 = Caption2 + StringTable2.GetText(510189) + CStr(Level) + StringTable2.GetText(910669) + CStr(_sampleCount / Level / ValueCount) + StringTable2.GetText(910692)
+        End If
+        ReportPrinter.WriteCell(Caption2, 0, Chart)
+        Caption2 = ""
+        ReportPrinter.Commit(Chart)
+        ' main effects
+        If Index > 0 Then
+            ReportPrinter.SetPosition(Chart, 1, 1)
+            ReportPrinter.WriteCell(_labels(8), 0, Chart)
+            ReportPrinter.AddSection(1, 8, _sectionIndex, Sections)
+            ReportPrinter.SetPosition(Chart, 0, 0)
+            ' header line
+            Caption2 = StringTable2.GetText(910705)
+
+            ' CurrentRank is a field, so its value stays after the loop.
+            For CurrentRank = 1 To ItemLimit
+                Caption2 = Caption2 + Categories(CurrentRank)
+                If CurrentRank < ItemLimit Then
+                    Caption2 = Caption2 + StringTable2.GetText(519221)
+                End If
+                ' Each factor name is added before the length test, so a flushed line can run past
+                ' 70 characters and keeps its trailing separator.
+                If Len(Caption2) > 70 Then
+                    ReportPrinter.WriteCell(Caption2, 0, Chart)
+                    Caption2 = ""
+                End If
+            Next CurrentRank
+            ' This writes whatever follows the last flush. It may be empty if the last name
+            ' triggered a flush.
+            ReportPrinter.WriteCell(Caption2, 0, Chart)
+            Caption2 = ""
+            ReportPrinter.Commit(Chart)
+            ' covariates
+            ReportPrinter.SetPosition(Chart, 1, 1)
+            ReportPrinter.WriteCell(_labels(9), 0, Chart)
+            ReportPrinter.AddSection(1, 9, _sectionIndex, Sections)
+            ReportPrinter.SetPosition(Chart, 0, 0)
+            ' Values line
+            Caption2 = StringTable2.GetText(910714)
+
+            For CurrentRank = 1 To Total
+                ' Factors get letters in order, so rank 1 is "A" and rank 26 is "Z".
+                Caption2 = Caption2 + Chr(CurrentRank + 64) + StringTable2.GetText(50052)
+            Next CurrentRank
+            Caption2 = Caption2 + StringTable2.GetText(910771)
+            ReportPrinter.WriteCell(Caption2, 0, Chart)
+            ReportPrinter.WriteCell(StringTable2.GetText(910776), 0, Chart)
+            ReportPrinter.WriteCell(StringTable2.GetText(910881), 0, Chart)
+            Caption2 = ""
+            For FirstRank = 1 To Index
+                ' Extra terms continue the lettering after the factors: with Total 3, the first
+                ' term is "D". Each key loses its last character, so every key must have at least
+                ' one character.
+                Caption2 = Caption2 + Chr(Total + 64 + FirstRank) + StringTable2.GetText(180058) + Left(Keys(FirstRank), Len(Keys(FirstRank)) - 1) + StringTable2.GetText(50052)
+            Next FirstRank
+            ReportPrinter.WriteCell(Caption2, 0, Chart)
+            ReportPrinter.Commit(Chart)
+        End If
+        ' residuals
+        If Horizon > 0 Then
+            ReportPrinter.SetPosition(Chart, 1, 1)
+            ReportPrinter.WriteCell(StringTable2.GetText(910948), 0, Chart)
+            ReportPrinter.SetPosition(Chart, 0, 0)
+            ' values
+            If FirstIndex > 0 Then
+                ReDim AxisLabels(FirstIndex)
+                LegendRows = 0
+                ' LegendRows ends as the length of the longest label, which bounds the pass below.
+                For FirstVisible = 1 To FirstIndex
+                    AxisLabels(FirstVisible) = ColumnNames(Groups(FirstVisible))
+                    LegendColumns = Len(AxisLabels(FirstVisible))
+                    If LegendColumns > LegendRows Then LegendRows = LegendColumns
+                Next FirstVisible
+                RankUtilities.Resize(FirstIndex, AxisLabels)
+                Caption2 = ""
+                ' Labels are written shortest first. Labels of equal length keep their array
+                ' order.
+                For FirstRank = 1 To LegendRows
+                    For FirstVisible = 1 To FirstIndex
+                        If Len(AxisLabels(FirstVisible)) = FirstRank Then Caption2 = Caption2 + AxisLabels(FirstVisible) + StringTable2.GetText(50052)
+                    Next FirstVisible
+                Next FirstRank
+                AxisLabels = Nothing
+                ReportPrinter.WriteCell(Caption2, 0, Chart)
+                Caption2 = ""
+            End If
+            ReportPrinter.Commit(Chart)
+        End If
+    End Sub
+End Class
+End Namespace

@@ -1,0 +1,166 @@
+Namespace Charting
+Partial Friend NotInheritable Class ReportTableBuilder
+
+    Private Sub WriteThreeWayTables()
+        Dim clsn1, clsn2, clsn3 As Integer
+        ' With fewer than three factors there is no triple to tabulate, so no table is written.
+        If DefaultMaxLength < 3 Then Exit Sub
+        ReDim Formats(3)
+        ' The loops visit each triple once, with BottomMargin < TopMargin < ZoomLevel. For
+        ' example, 4 factors give 4 triples: 123, 124, 134 and 234.
+        For BottomMargin = 1 To DefaultMaxLength - 1
+            AppHelpers.Tick()
+            Formats(1) = ColumnFactors(BottomMargin).VarName
+            For TopMargin = BottomMargin + 1 To DefaultMaxLength
+                Formats(2) = ColumnFactors(TopMargin).VarName
+                For ZoomLevel = TopMargin + 1 To DefaultMaxLength
+                    Formats(3) = ColumnFactors(ZoomLevel).VarName
+                    ' Both cubes are re-created for every triple. Without this, sums and counts
+                    ' would carry over from the previous triple.
+                    ReDim clsNotCorrected(1, 1, 1)
+                    ReDim CubeCounts(1, 1, 1)
+                    For LastRank = 1 To _sampleCount
+                        ' Only a sign of exactly -1 goes to index 0. Any other value, including 0,
+                        ' goes to index 1.
+                        If _signMatrix(LastRank, BottomMargin) = -1 Then
+                            RightMargin = 0
+                        Else
+                            RightMargin = 1
+                        End If
+                        If _signMatrix(LastRank, TopMargin) = -1 Then
+                            LeftMargin = 0
+                        Else
+                            LeftMargin = 1
+                        End If
+                        If _signMatrix(LastRank, ZoomLevel) = -1 Then
+                            TiesMethod = 0
+                        Else
+                            TiesMethod = 1
+                        End If
+                        ' Each cell totals the residuals of its cases. The matching CubeCounts
+                        ' cell counts how many cases fell there.
+                        clsNotCorrected(RightMargin, LeftMargin, TiesMethod) = clsNotCorrected(RightMargin, LeftMargin, TiesMethod) + Residuals(LastRank)
+                        CubeCounts(RightMargin, LeftMargin, TiesMethod) = CubeCounts(RightMargin, LeftMargin, TiesMethod) + 1
+                    Next LastRank
+                    ' ItemHeight is reset per triple, because the table below is written only if
+                    ' it is still 0 after all eight calls.
+                    ItemHeight = 0
+                    clsn1 = 0
+                    clsn2 = 0
+                    clsn3 = 0
+                    ' All three arguments are 0 here, so their order does not matter. The later
+                    ' calls pass clsn3 first, and their step comments list the values in call
+                    ' order.
+                    RotationEncoder.ClsTransPostHocCount(clsn1, clsn2, clsn3, clsNotCorrected, CubeCounts, ItemHeight, Kurtosis)
+                    clsn3 = 1 ' Step 1,0,0
+                    clsn2 = 0
+                    clsn1 = 0
+                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, clsNotCorrected, CubeCounts, ItemHeight, Skewness)
+                    clsn3 = 0 ' Step 0,1,0
+                    clsn2 = 1
+                    clsn1 = 0
+                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, clsNotCorrected, CubeCounts, ItemHeight, Variance)
+                    clsn3 = 1
+                    clsn2 = 1
+                    clsn1 = 0
+                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, clsNotCorrected, CubeCounts, ItemHeight, StdDeviation)
+                    clsn3 = 0
+                    clsn2 = 0
+                    clsn1 = 1
+                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, clsNotCorrected, CubeCounts, ItemHeight, MedianValue)
+                    clsn3 = 1
+                    clsn2 = 0
+                    clsn1 = 1
+                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, clsNotCorrected, CubeCounts, ItemHeight, MeanValue)
+                    clsn3 = 0
+                    clsn2 = 1
+                    clsn1 = 1
+                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, clsNotCorrected, CubeCounts, ItemHeight, MaxValue)
+                    clsn3 = 1
+                    clsn2 = 1
+                    clsn1 = 1
+                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, clsNotCorrected, CubeCounts, ItemHeight, MinValue)
+                    If ItemHeight = 0 Then
+                        ReportSettings.LayoutSettings.ReportStyle = 11
+                        ReportPrinter.BeginTable(Chart)
+                        ReportPrinter.SetPosition(Chart, 1, 1)
+                        Chart.FirstSectionTitle = 1
+                        ReportPrinter.WriteTitle(_labels(11) & ColumnFactors(TopMargin).VarName & StringTable2.GetText(512488) & ColumnFactors(BottomMargin).VarName & _
+                                             StringTable2.GetText(512488) & ColumnFactors(ZoomLevel).VarName & StringTable2.GetText(819999) & _
+                                             Factors(1).VarName, 0, Chart)
+                        ReportPrinter.AddSection(1, 11, _sectionIndex, Sections)
+                        ReportPrinter.Commit(Chart)
+                        ReportPrinter.ApplyRuler(_rulers(6), Chart)
+                        ' The factor name is repeated across all four columns so the header spans
+                        ' the level columns.
+                        ReportPrinter.WriteCell("", 0, Formats(1), 0, Formats(1), 0, Formats(1), 0, Formats(1), 0, Chart)
+                        ' The first factor's levels head the columns in pairs: 1, 1, 2, 2.
+                        ReportPrinter.WriteCell("", 0, SecondaryGrid(BottomMargin, 1), 0, SecondaryGrid(BottomMargin, 1), 0, SecondaryGrid(BottomMargin, 2), 0, SecondaryGrid(BottomMargin, 2), 0, Chart)
+                        ReportPrinter.WriteCell("", 0, Formats(3), 0, Formats(3), 0, Formats(3), 0, Formats(3), 0, Chart)
+                        ' The third factor's levels alternate under them: 1, 2, 1, 2. Each column
+                        ' is therefore one pair of levels of the first and third factors.
+                        ReportPrinter.WriteCell(Formats(2), 0, SecondaryGrid(ZoomLevel, 1), 0, SecondaryGrid(ZoomLevel, 2), 0, SecondaryGrid(ZoomLevel, 1), 0, SecondaryGrid(ZoomLevel, 2), 0, Chart)
+                        ReportPrinter.SetPosition(Chart, 0, 0)
+                        ' This row holds the outputs of the steps whose middle digit is 0, in the
+                        ' order 0,0,0; 0,0,1; 1,0,0; 1,0,1. It matches the column order set by the
+                        ' two header rows.
+                        ReportPrinter.WriteCell(SecondaryGrid(TopMargin, 1), 0, FormatHelpers.FormatNumber(Kurtosis, NumberFormat), Alignment, _
+                                                FormatHelpers.FormatNumber(MedianValue, NumberFormat), Alignment, _
+                                                FormatHelpers.FormatNumber(Skewness, NumberFormat), Alignment, _
+                                                FormatHelpers.FormatNumber(MeanValue, NumberFormat), Alignment, Chart)
+                        ' This row holds the steps whose middle digit is 1, in the same column
+                        ' order.
+                        ReportPrinter.WriteCell(SecondaryGrid(TopMargin, 2), 0, FormatHelpers.FormatNumber(Variance, NumberFormat), Alignment, _
+                                                FormatHelpers.FormatNumber(MaxValue, NumberFormat), Alignment, _
+                                                FormatHelpers.FormatNumber(StdDeviation, NumberFormat), Alignment, _
+                                                FormatHelpers.FormatNumber(MinValue, NumberFormat), Alignment, Chart)
+                        ReportPrinter.Commit(Chart)
+                    End If
+                Next ZoomLevel
+            Next TopMargin
+        Next BottomMargin
+    End Sub
+    Private Sub WriteSummaryReport()
+        ' The style grows with the number of factors. For example, 4 factors give style 16.
+        ReportSettings.LayoutSettings.ReportStyle = 12 + DefaultMaxLength
+        ReportPrinter.BeginTable(Chart)
+        ReportPrinter.SetPosition(Chart, 1, 1)
+        Chart.FirstSectionTitle = 1
+        ReportPrinter.WriteTitle(_labels(12), 0, Chart)
+        ReportPrinter.AddSection(1, 12, _sectionIndex, Sections)
+        ReportPrinter.Commit(Chart)
+        Chart.FirstSectionTitle = 1
+        ReportPrinter.WriteTitle(StringTable2.GetText(911005), 0, Chart)
+        ReportPrinter.SetPosition(Chart, 0, 0)
+        ReportPrinter.ApplyRuler(_rulers(5), Chart)
+        ReportPrinter.WriteCell(StringTable2.GetText(558814), 0, Factors(1).VarName, 0, Chart)
+        ReportPrinter.WriteCell(StringTable2.GetText(121035), 0, CStr(_sampleCount), 0, Chart)
+        ReportPrinter.WriteCell(StringTable2.GetText(911026), 0, CStr(ValueCount), 0, Chart)
+        If Horizon > 0 Then
+            ReportPrinter.WriteCell(StringTable2.GetText(911037), 0, LayerFactors(1).VarName, 0, Chart)
+            Caption2 = ""
+            ' Rows 1 to Level are joined with the separator between them and none after the last.
+            ' If Level is below 1, the caption stays empty.
+            For FirstVisible = 1 To Level
+                Caption2 = Caption2 & Rows(FirstVisible)
+                If FirstVisible < Level Then Caption2 = Caption2 + StringTable2.GetText(280137)
+            Next FirstVisible
+            ReportPrinter.WriteCell(StringTable2.GetText(911052), 0, Caption2, 0, Chart)
+        Else
+            ReportPrinter.WriteCell(StringTable2.GetText(911037), 0, StringTable2.GetText(152145), 0, Chart)
+        End If
+        ReportPrinter.Commit(Chart)
+        ReportPrinter.SetPosition(Chart, 1, 1)
+        ReportPrinter.WriteCell(StringTable2.GetText(730510), 0, StringTable2.GetText(730510), 0, StringTable2.GetText(527484), 0, StringTable2.GetText(527484), 0, Chart)
+        ReportPrinter.WriteCell(StringTable2.GetText(64941), 0, StringTable2.GetText(185100), 0, StringTable2.GetText(911079), 0, StringTable2.GetText(911086), 0, Chart)
+        ReportPrinter.SetPosition(Chart, 0, 0)
+        For _charIndex = 1 To DefaultMaxLength
+            ' The group letter comes from the index: 1 gives "A", 2 gives "B", and so on.
+            GroupLabel = Chr(_charIndex + 64) & StringTable2.GetText(37187) & _charIndex & StringTable2.GetText(36886)
+            ReportPrinter.WriteCell(GroupLabel, 0, ColumnFactors(_charIndex).VarName, 0, SecondaryGrid(_charIndex, 1), 0, SecondaryGrid(_charIndex, 2), 0, Chart)
+        Next _charIndex
+        ReportPrinter.Commit(Chart)
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,41 @@
+Namespace Charting
+Module RotationEncoder
+    '-----------------------------------------------------------------------------------------------------------------------
+
+    Public Sub EncodeInPlace(ByRef MySet As String)            'Remove duplicate characters in a set
+        '---------------------------------------------------------------------------------------------------------------------
+        Dim Mat() As Integer, I As Integer, hold() As Integer, n As Integer, num As Integer, Msg As String
+        Msg = StringTable2.GetText(50052)
+        FormatHelpers.CheckSet(MySet, Msg)
+        num = Len(MySet)
+        ReDim hold(num)
+        ReDim Mat(num)
+        For I = 1 To num
+            Mat(I) = Asc(Mid(MySet, I, 1))
+        Next I
+        RankUtilities.SortIndices(0, num, Mat, hold)
+        n = 0
+        For I = 1 To num
+            If I < num Then
+                ' Keeps a character only when the next sorted one differs, so each run of equal
+                ' characters gives one copy, e.g. "baca" becomes "abc".
+                If Mat(hold(I)) <> Mat(hold(I + 1)) Then
+                    n = n + 1
+                    Mid$(MySet, n, 1) = Chr(Mat(hold(I)))
+                End If
+            Else
+                ' The last sorted character has no successor and always ends a run.
+                n = n + 1                                      'I = num
+                Mid$(MySet, n, 1) = Chr(Mat(hold(I)))
+            End If
+        Next I
+        ' An empty set skips the loops and leaves n at 0.
+        If n > 0 Then
+            MySet = Left(MySet, n)
+        Else
+            MySet = ""
+        End If
+        '------------------------------------------------------------------------------------------------------------------------------------
+    End Sub
+End Module
+End Namespace

@@ -1,0 +1,84 @@
+Option Strict Off
+Option Explicit On
+Namespace Charting
+Friend NotInheritable Class SurfacePlotLauncher
+	Dim reportWriter As PlotData.HeType
+	Dim rulers() As PlotData.RulerType
+	Dim sectionList() As PlotData.SectionListType
+	Dim ppcrNum As Integer
+	Dim sinRunningTotal As Integer
+	Dim outputLines() As String
+	Dim messages() As String
+	Dim sectionCount As Integer
+	Dim zeroCount As Integer
+	Dim itemCount As Integer
+	Dim tableIndex As Integer
+	Dim graphNumber As Integer
+	Dim labelText1 As String
+	Dim labelText2 As String
+	Dim labelText3 As String
+	Dim plotArray() As ChartStructures.PlotArrayType
+	Dim validRowsCount As Integer
+    Dim obsIndex As Integer
+	Dim xValue As ValueModule.ValueType
+	Dim yValue As ValueModule.ValueType
+	Dim zValue As ValueModule.ValueType
+	Dim xObject As Object
+	Dim yObject As Object
+	Dim zObject As Object
+	Dim contourSubType As BRAVATRO.Enums._ContourSubType
+	Dim labelSubstitutes As ChartStructures.LabelSubstitutesType
+	Dim rowIndex As Integer
+	Dim columnIndex As Integer
+
+	''' <summary>
+	''' A note is always appended. When numRows is zero or less, nothing else happens, so plotCount,
+	''' metaFileNames and inString keep their values.
+	''' </summary>
+	Public Sub ShowSurfacePlot(ByRef subType As Integer, ByRef numRows As Integer, ByRef xyzData() As ChartStructures.PlotArrayType, ByRef labelSubs As ChartStructures.LabelSubstitutesType, ByRef plotCount As Integer, ByRef metaFileNames() As String, ByRef editInteractive As Integer, ByRef inString As String, ByRef panelForm As BRAVATRO.PanelFrm)
+		Dim sp3saves As ChartStructures.SpInParmsType
+		Dim Labels As ChartStructures.LabelSubstitutesType
+
+		With panelForm
+			RichTextHelper.AppendNote(.RichTextBox_Notes, StringTable2.GetText(533110))
+		End With
+		If numRows > 0 Then
+			Labels = CType(labelSubs.Clone, ChartStructures.LabelSubstitutesType)
+			sp3saves.Labels = Labels
+			sp3saves.NumRows = numRows
+			ReDim sp3saves.GroupName(sp3saves.NumGroups)
+			' plotCount is raised before the resize, so the new name goes in at index plotCount,
+			' the new upper bound. Preserve keeps the earlier names.
+			plotCount = plotCount + 1
+			ReDim Preserve metaFileNames(plotCount)
+			metaFileNames(plotCount) = FileHelpers.MakeFileName(StringTable2.GetText(1200650), StringTable2.GetText(531476))
+			sp3saves.MetaFileName = metaFileNames(plotCount)
+			sp3saves.EditInteractive = editInteractive
+
+            sp3saves.Formtype = BRAVATRO.Enums._FormType.SurfacePlot3DFrm
+
+			' The dialog opens only when interactive editing is requested and the report is not in
+			' batch mode. Otherwise the settings go to rendering as passed.
+			If ((sp3saves.EditInteractive <> 0)) And ReportSettings.BatchMode = False Then
+                AppContext.ChartFormFactory.SurfacePlot3DForm().PlotSettings.PlotSubType = CType(subType, BRAVATRO.Enums._PlotSubType)
+                With AppContext.ChartFormFactory.SurfacePlot3DForm()
+                    .InParms.SPL = CType(sp3saves.Clone, ChartStructures.SpInParmsType)
+                    .InParms.SPL.GraphicsInitType = 2
+                    .InParms.InString = inString
+                    ' Array Clone gives the dialog its own array object rather than the caller's
+                    ' xyzData array.
+                    .InParms.XYZData = CType(xyzData.Clone, ChartStructures.PlotArrayType())
+                    AppContext.ChartFormFactory.SurfacePlot3DForm().ShowDialog()
+                    ' On cancel, the caller's inString stays unchanged.
+                    If AppContext.ChartFormFactory.SurfacePlot3DForm().Cancelled = False Then
+                        inString = .InParms.InString
+                    End If
+                    AppContext.ChartFormFactory.SurfacePlot3DForm().Dispose()
+                End With
+			End If
+			' This runs whether the dialog was skipped, accepted or cancelled.
+			SurfacePlot3DInputs.RenderSurfacePlot(subType, sp3saves, xyzData, inString)
+		End If
+	End Sub
+End Class
+End Namespace

@@ -1,0 +1,235 @@
+Namespace Charting
+    Friend NotInheritable Partial Class ControlChartCalculator
+        Private Title As String
+        Private Iterations As Integer
+        Private _panelForm As BRAVATRO.PanelFrm
+        Private EstimatorKind As PlotData.HeType
+        Private Footer As String
+        Private Opacity As Double
+        Private Padding As Double
+        Private Slots() As Integer
+        Private _chartParams As ChartDataModule.QCXbarParmsType
+        Private CoefficientTable(,) As Double
+        Private Label As String
+        Private _labels() As String
+        Private _rulers() As PlotData.RulerType
+        Private SecondaryCoefficients(,) As Double
+        Private Generation As Integer
+        Private _sectionLists() As PlotData.SectionListType
+        Private RowIndex As Integer
+        Private Plane(,) As Double
+        Private Tags() As Integer
+        Private ColumnIndex As Integer
+        Private Category As Integer
+
+        ''' <summary>
+        ''' Writes the Rbar or Sbar section for the subgroup row RowIndex. Every lookup below
+        ''' indexes by RowIndex, so RowIndex must be valid for Slots, Tags, Plane, both coefficient
+        ''' tables and the rbar/sbar limit arrays.
+        ''' </summary>
+        Private Sub BuildRangeSection()
+            '
+            'Set up labels for Rbar or Sbar
+            '
+            If (_chartParams.RangeChart = 0) Then
+                Footer = StringTable2.GetText(179036)
+                ' Opacity and Padding carry the lower and upper control limits into the limits row
+                ' written further down. Footer carries that row's label.
+                Opacity = _chartParams.rbarLow(RowIndex)
+                Padding = _chartParams.rbarUp(RowIndex)
+            Else
+                Footer = StringTable2.GetText(413402)
+                Opacity = _chartParams.sbarLow(RowIndex)
+                Padding = _chartParams.sbarUp(RowIndex)
+            End If
+            ' A range or standard deviation cannot be negative, so a lower limit computed below
+            ' zero is reported as zero. The upper limit is not clamped.
+            If (Opacity < 0) Then Opacity = 0
+            '
+            'Set the notes
+            '
+            ReportSettings.LayoutSettings.ReportStyle = 25
+            RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _labels(20))
+            '
+            EstimatorKind.TitleRuler = _rulers(6)
+            ReportPrinter.PrintReport(EstimatorKind)
+            ReportPrinter.ApplyTabsToSelection(_rulers(1), EstimatorKind)
+            AppHelpers.Tick()
+            '
+            ' --------------------------
+            '   Short caption bar
+            ' --------------------------
+            '
+            ReportPrinter.SetPosition(EstimatorKind, 1, 1)
+            EstimatorKind.FirstSectionTitle = 1
+            ReportPrinter.WriteLabel(StringTable2.GetText(972129) & Label, StringTable2.GetText(972129) & Label, 0, EstimatorKind)
+            '
+            ReportPrinter.AddSection(124, 20, Generation, _sectionLists)
+            ReportPrinter.ApplyTabsToSelection(_rulers(2), EstimatorKind)
+            ReportPrinter.SetPosition(EstimatorKind, 0, 0)
+            ReportPrinter.WriteCell(StringTable2.GetText(874858), 0, Slots(RowIndex), Iterations, EstimatorKind)
+            ReportPrinter.Commit(EstimatorKind)
+            '
+            ' ----------------------
+            '      Column Heading
+            ' ----------------------
+            '
+            ReportPrinter.ApplyTabsToSelection(_rulers(10), EstimatorKind)
+            ReportPrinter.SetPosition(EstimatorKind, 1, 1)
+            ReportPrinter.WriteCell(StringTable2.GetText(972213), 0, StringTable2.GetText(725179), 0, EstimatorKind)
+            '
+            ' ----------------------
+            '       Values
+            ' ----------------------
+            '
+            ReportPrinter.SetPosition(EstimatorKind, 0, 0)
+            ' Category 0 picks the value by ColumnIndex, and Category 1 picks it by chart type.
+            ' Any other Category writes the Plane value, then the matching column-0 coefficient
+            ' for the chart type.
+            Select Case Category
+                Case 0
+                    If (ColumnIndex = 2) Then
+                        ReportPrinter.WriteCell(StringTable2.GetText(875185), 0, CoefficientTable(RowIndex, 1), Iterations, EstimatorKind)
+                    Else
+                        ReportPrinter.WriteCell(StringTable2.GetText(875196), 0, SecondaryCoefficients(RowIndex, 3), Iterations, EstimatorKind)
+                    End If
+                Case 1
+                    If (_chartParams.RangeChart = 0) Then
+                        ReportPrinter.WriteCell(StringTable2.GetText(875185), 0, CoefficientTable(RowIndex, 1), Iterations, EstimatorKind)
+                    Else
+                        ReportPrinter.WriteCell(StringTable2.GetText(972236), 0, SecondaryCoefficients(RowIndex, 1), Iterations, EstimatorKind)
+                    End If
+                Case Else
+                    ReportPrinter.WriteCell(StringTable2.GetText(972283), 0, Plane(RowIndex, 0), Iterations, EstimatorKind)
+                    If (_chartParams.RangeChart = 0) Then
+                        ReportPrinter.WriteCell(StringTable2.GetText(972342), 0, CoefficientTable(RowIndex, 0), Iterations, EstimatorKind)
+                    Else
+                        ReportPrinter.WriteCell(StringTable2.GetText(972381), 0, SecondaryCoefficients(RowIndex, 0), Iterations, EstimatorKind)
+                    End If
+            End Select
+            '
+            ReportPrinter.Commit(EstimatorKind)
+            '
+            ' --------------------------
+            '   Short caption bar
+            ' --------------------------
+            '
+            ReportPrinter.SetPosition(EstimatorKind, 1, 1)
+            EstimatorKind.FirstSectionTitle = 1
+            ReportPrinter.WriteLabel(StringTable2.GetText(972420) & Label, StringTable2.GetText(972420) & Label, 0, EstimatorKind)
+            '
+            ReportPrinter.AddSection(124, 20, Generation, _sectionLists)
+            ReportPrinter.ApplyTabsToSelection(_rulers(9), EstimatorKind)
+            ReportPrinter.SetPosition(EstimatorKind, 0, 0)
+            ReportPrinter.WriteCell(StringTable2.GetText(1132165) & CStr(Tags(RowIndex)) & StringTable2.GetText(172067), 0, EstimatorKind)
+            ReportPrinter.SetPosition(EstimatorKind, 1, 1)
+            ReportPrinter.Commit(EstimatorKind)
+            '
+            ' ----------------------
+            '      Column Heading
+            ' ----------------------
+            '
+            EstimatorKind.Underline = True
+            ReportPrinter.WriteCell("", 0, StringTable2.GetText(972479), 0, EstimatorKind)
+            ReportPrinter.WriteCell(StringTable2.GetText(972530), 0, StringTable2.GetText(83975), 0, StringTable2.GetText(84038), 0, EstimatorKind)
+            '
+            ' ===================================
+            ' Low and Up Limits
+            ' ===================================
+            '
+            ReportPrinter.SetPosition(EstimatorKind, 0, 0)
+            ' The limits row uses the values chosen at the top of this routine, after the lower
+            ' limit has been clamped.
+            ReportPrinter.WriteCell(Footer, 0, Opacity, Iterations, Padding, Iterations, EstimatorKind)
+            ReportPrinter.Commit(EstimatorKind)
+            AppHelpers.Tick()
+            '
+            ' --------------------------
+            '   Short caption bar
+            ' --------------------------
+            '
+            ReportPrinter.ApplyTabsToSelection(_rulers(11), EstimatorKind)
+            ReportPrinter.SetPosition(EstimatorKind, 1, 1)
+            EstimatorKind.FirstSectionTitle = 1
+            ReportPrinter.WriteLabel(StringTable2.GetText(820368) & Label, StringTable2.GetText(820368) & Label, 0, EstimatorKind)
+            '
+            ReportPrinter.AddSection(125, 25, Generation, _sectionLists)
+            ReportPrinter.Commit(EstimatorKind)
+            '
+            ' ----------------------
+            '      Column Heading
+            ' ----------------------
+            '
+            EstimatorKind.Underline = True
+            ReportPrinter.WriteCell(StringTable2.GetText(11506), 0, StringTable2.GetText(756746), 0, StringTable2.GetText(756746), 0, EstimatorKind)
+            ReportPrinter.WriteCell(StringTable2.GetText(290665), 0, StringTable2.GetText(318728), 0, StringTable2.GetText(755524), 0, EstimatorKind)
+            '
+            ' ----------------------
+            '       Values
+            ' ----------------------
+            '
+            ReportPrinter.SetPosition(EstimatorKind, 0, 0)
+            ' At most one of the next three rows is marked with the suffix, picked by ColumnIndex
+            ' (2, 3 or 1). Any other ColumnIndex leaves all three unmarked.
+            If (ColumnIndex = 2) Then
+                Title = StringTable2.GetText(181313)
+            Else
+                Title = ""
+            End If
+            ' Each row pairs a calculated value with the Plane entry from the same column. For
+            ' example, CoefficientTable column 2 is paired with Plane column 2.
+            ReportPrinter.WriteCell(StringTable2.GetText(820417) & Title, 0, CoefficientTable(RowIndex, 2), Iterations, Plane(RowIndex, 2), Iterations, EstimatorKind)
+            '
+            If (ColumnIndex = 3) Then
+                Title = StringTable2.GetText(181313)
+            Else
+                Title = ""
+            End If
+            ReportPrinter.WriteCell(StringTable2.GetText(820446) & Title, 0, SecondaryCoefficients(RowIndex, 3), Iterations, Plane(RowIndex, 3), Iterations, EstimatorKind)
+            '
+            If (ColumnIndex = 1) Then
+                Title = StringTable2.GetText(181313)
+            Else
+                Title = ""
+            End If
+            ReportPrinter.WriteCell(StringTable2.GetText(820501) & Title, 0, SecondaryCoefficients(RowIndex, 1), Iterations, Plane(RowIndex, 1), Iterations, EstimatorKind)
+            '
+            ReportPrinter.Commit(EstimatorKind)
+            '
+            If Category = 2 Or Category = 3 Then
+                '
+                ' ----------------------
+                '      Column Heading
+                ' ----------------------
+                '
+                ReportPrinter.SetPosition(EstimatorKind, 1, 1)
+                ' This heading and its values row are written only for Category 2 or 3, so other
+                ' categories end the section with the closing text alone.
+                ReportPrinter.WriteCell(StringTable2.GetText(823101), 0, StringTable2.GetText(820887), 0, StringTable2.GetText(820887), 0, EstimatorKind)
+                ' Title still holds what was set for ColumnIndex = 1 just above, so these two
+                ' headings carry the suffix only when ColumnIndex is 1.
+                ReportPrinter.WriteCell(StringTable2.GetText(972594), 0, StringTable2.GetText(875185) & Title, 0, StringTable2.GetText(875196) & Title, 0, EstimatorKind)
+                '
+                ' ----------------------
+                '      Values
+                ' ----------------------
+                '
+                ReportPrinter.SetPosition(EstimatorKind, 0, 0)
+                ' The column order here (Plane, CoefficientTable, SecondaryCoefficients) must stay
+                ' in step with the three headings written just above.
+                ReportPrinter.WriteCell(Plane(RowIndex, 0), Iterations, CoefficientTable(RowIndex, 0), Iterations, SecondaryCoefficients(RowIndex, 0), Iterations, EstimatorKind)
+                ReportPrinter.Commit(EstimatorKind)
+            End If
+            '
+            ReportPrinter.WriteCell(StringTable2.GetText(820583), 0, EstimatorKind)
+            ' The first Commit ends the closing text row, and the second ends the table, so both
+            ' are needed.
+            ReportPrinter.Commit(EstimatorKind)
+            '
+            ' Close the table
+            ReportPrinter.Commit(EstimatorKind)
+
+        End Sub
+        '
+    End Class
+End Namespace
