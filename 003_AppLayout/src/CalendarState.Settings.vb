@@ -87,7 +87,7 @@ Partial Module CalendarState
             SharedState.ChartColorScheme = NumericConverter.ToDouble(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(22468), ResourceStrings.GetString(28998), ResourceStrings.GetString(20279), 500))
             SharedState.ChartMarkerSize = NumericConverter.ToDouble(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(22468), ResourceStrings.GetString(101026), ResourceStrings.GetString(1976), 500))
             SharedState.ChartPointCount = NumericConverter.ToDouble(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(22468), ResourceStrings.GetString(101051), ResourceStrings.GetString(1976), 500))
-            With SharedState.ChartPlacement
+            With SharedState.WindowPlacement
                 .Force00 = NumericConverter.ToDouble(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(22468), ResourceStrings.GetString(301719), ResourceStrings.GetString(1976), 500))
             End With
             SharedState.ZoomLevel = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(294400), ResourceStrings.GetString(294415), ResourceStrings.GetString(9038), 500))

@@ -26,7 +26,7 @@ Partial Module CalendarState
 		' Lets the splash screen paint before the slower setup steps run.
 		Application.DoEvents()
 
-		SharedState.RunState = SharedState.SwitchState.[On]
+		SharedState.SwitchMode = SharedState.SwitchState.[On]
 		SharedState.LicenseKey = My.Application.Info.AssemblyName
 		SharedState.ReleaseNumber = 7
 		SharedState.StartupLimit = 30

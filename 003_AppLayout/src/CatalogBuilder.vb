@@ -1,4 +1,13 @@
 Module CatalogBuilder
+    ''' <summary>The procedure catalogue that Build fills at startup.</summary>
+    Public Catalog As ReportModule.ItemCollection
+
+    ''' <summary>Fills Catalog anew, so a second call does not double the roll-up text.</summary>
+    Public Sub Build()
+        Catalog = New ReportModule.ItemCollection
+        PopulateCatalog(Catalog, False)
+    End Sub
+
     Function JoinIntegers(values() As Integer) As String
         Dim count As Integer
         Dim result As String = ""

@@ -337,7 +337,7 @@ Friend Module HypothesisMath
 
         Else
 
-            Select Case options.AltHypothesis
+            Select Case options.AltHypoType
 
                 Case PASS_15.Enums._AltHypo2.OneSided
                     ' With equal means the one-sided test takes tail 2.

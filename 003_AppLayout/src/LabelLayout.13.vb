@@ -86,12 +86,12 @@ Partial Friend Module LabelLayout
 
             ' At most one leading and one trailing separator are removed here and put back
             ' after the rebuild, so the edges come out as they went in.
-            If Left(selection, 1) = StringTable.Lookup(33410) Then
+            If Strings.Left(selection, 1) = StringTable.Lookup(33410) Then
                 selection = Right(selection, selection.Length - 1)
                 leading = True
             End If
             If Right(selection, 1) = StringTable.Lookup(33410) Then
-                selection = Left(selection, selection.Length - 1)
+                selection = Strings.Left(selection, selection.Length - 1)
                 trailing = True
             End If
 

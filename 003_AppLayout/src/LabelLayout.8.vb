@@ -222,6 +222,7 @@ Partial Module LabelLayout
             Confirm
             Finish
             Cancel
+            Compact
         End Enum
     End Structure
 

@@ -287,7 +287,7 @@ Partial Module LabelLayout
 
         Public RowCount As Integer
         Public Rows As IndexBuffer()
-        Public Sub AddRow(indices As Integer())
+        Public Sub AddRow(ParamArray indices As Integer())
 
             RowCount = (RowCount + 1)
             ' Rows uses the same scheme as Items: slot 0 is left empty and RowCount is the upper

@@ -927,12 +927,12 @@ End Structure
 End Structure
 
 Public Structure ItemDetailType
-    Public CombineOp As Int32
+    Public Combine As Int32
     Public CompareOp As Int32
-    Public IsTextValue As Int32
-    Public NumberValue As Double
+    Public IsText As Int32
+    Public NumValue As Double
     Public TextValue As String
-    Public ValueIndex As Int32
+    Public ObjIndex As Int32
 End Structure
 
 Public Structure PageLayoutType
@@ -1134,18 +1134,18 @@ End Structure
 Public Structure ColorSchemeType
     Public HighlightColor As System.Drawing.Color
     Public SelectedColor As System.Drawing.Color
-    Public OriginalColor As System.Drawing.Color
-    Public TextColor As System.Drawing.Color
+    Public OriginalBackColor As System.Drawing.Color
+    Public OriginalLabelColor As System.Drawing.Color
     Public BackColor As System.Drawing.Color
-    Public CurrentIndex As Int32
-    Public StartIndex As Int32
-    Public Rows() As SeriesGroupType
-    Public RowCount As Int32
+    Public CurrentStep As Int32
+    Public FirstStep As Int32
+    Public Steps() As SeriesGroupType
+    Public StepCount As Int32
     Public ColumnCount As Int32
-    Public PreviousIndex As Int32
-    Public ParsedFlag As Int32
+    Public LastStep As Int32
+    Public HasScript As Int32
     Public EntryCount As Int32
-    Public StopFlag As Int32
+    Public Halted As Int32
 End Structure
 
 Public Structure VariableValueType
@@ -1244,6 +1244,9 @@ Public Structure ScaleSettingsType
     Public Setting5 As Int32
     Public Setting6 As Int32
     Public Setting7 As Int32
+    Public Ratio As Double
+    Public Counter As Int32
+    Public MaxCount As Int32
 End Structure
 
 Public Structure StringListType
@@ -1861,6 +1864,8 @@ End Structure
 Public Structure IntPair2Type
     Public Height As Int32
     Public Width As Int32
+    Public First As Int32
+    Public Second As Int32
 End Structure
 
 Public Structure MixedListType
@@ -1951,6 +1956,11 @@ Public Structure GridSpecType
     Public Item13 As Int32
     Public Item14 As Int32(,)
     Public Item15 As Int32()
+    ''' <summary>LookupTable slots of the colours 1 to ColorCount and of the brushes 1 to BrushCount.</summary>
+    Public ColorIndex As Int32()
+    Public ColorCount As Int32
+    Public BrushIndex As Int32()
+    Public BrushCount As Int32
 End Structure
 
 Public Structure LargeOptionsType
@@ -1990,6 +2000,14 @@ Public Structure LargeOptionsType
     Public AltHypo As Int32
     Public AltHypoType As PASS_15.Enums._AltHypo2
     Public AltHypoDirection As PASS_15.Enums._AltHypoDirection2
+    ''' <summary>1 when AltHypoDirection chooses the tail, else AltHypoType does.</summary>
+    Public UseDirection As Int32
+    ''' <summary>1 upper, 2 lower, 3 two-sided.</summary>
+    Public TailType As Int32
+    Public UseNormal As Int32
+    Public EqualVariances As Int32
+    ''' <summary>0: rows 7 and 8 are n1 and n2; 1: n2 is n1 times row 8; 2: row 7 is the total, row 8 the percent in group 1.</summary>
+    Public SampleSizeMode As Int32
     Public Option64 As Int32
     Public Option04 As Int32
     Public Option05 As Int32
@@ -2058,11 +2076,11 @@ End Structure
 ''' StepCount is stored separately from the length of Steps.
 ''' </summary>
 Public Structure SeriesGroupType
-    Public Steps As ItemDetailType()
+    Public Conditions As ItemDetailType()
     Public Name As String
-    Public PreviousIndex As Int32
-    Public StepCount As Int32
-    Public RowKind As Int32
-    Public TargetIndex As Int32
+    Public LastStep As Int32
+    Public ConditionCount As Int32
+    Public StepType As Int32
+    Public Target As Int32
 End Structure
 End Module

@@ -22,6 +22,12 @@ Module ReportModule
 		Dim Format As ChartFormat.Style
 		Dim Legend As String
 		Dim Alignment As Integer
+		Dim Title As String
+		''' <summary>1 when the procedure's panel is open.</summary>
+		Dim Mode As Integer
+		Dim State As Integer
+		''' <summary>Nonzero for a procedure in use; 1 for one that is listed as active.</summary>
+		Dim Status As Integer
 	End Structure
 	
 	''' <summary>

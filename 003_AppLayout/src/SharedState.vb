@@ -526,4 +526,96 @@ Module SharedState
     Public CounterC(8) As Integer
     Public IndexBuffer(20) As Integer
 
+#Region "       Settings and state kept for the whole program"
+    Public Structure ScreenMetricsType
+        ''' <summary>The dpi the panels are laid out for (120).</summary>
+        Public DesignDpiX As Single
+        Public DesignDpiY As Single
+        Public DpiX As Single
+        Public DpiY As Single
+        Public ScaleX As Double
+        Public ScaleY As Double
+        Public NeedsScaling As Boolean
+    End Structure
+
+    Public Structure MainLayoutType
+        Public Caption As String
+    End Structure
+
+    Public ScreenMetrics As ScreenMetricsType
+    Public Layout As MainLayoutType
+    Public ApplicationTitle As String
+    Public CommandLine As String
+    Public ReleaseNumber As Integer
+    Public StartupLimit As Integer
+    Public StartupMode As Integer
+    Public StartupView As Integer
+    Public IsClosing As Boolean
+    Public OutputFormCount As Integer
+    Public OutputFolderState As Integer
+    Public RecentFileLimit As Integer
+    Public ReopenLastFile As Boolean
+    Public LastSavedFile As String
+    ''' <summary>The absolute-level mode that panel files are saved under.</summary>
+    Public LevelMode As Integer
+    Public CurrentDirId As Long
+    Public KeepTaxClusters As Integer
+    ''' <summary>The alpha or confidence level given to an item disabled in the trial.</summary>
+    Public DefaultAlpha As Double
+
+    Public PrecisionDigits As Integer
+    Public ReportFontSize As Integer
+    Public ReportMargin As Integer
+    Public DateFormat As String
+    Public ShowTitles As Boolean
+    Public ShowNotes As Boolean
+    Public ShowReferences As Boolean
+    Public ShowWarnings As Boolean
+    Public AutoSave As Boolean
+    Public LogoSizeMode As Integer
+    Public LogoVisible As Boolean
+    Public LogoPosition As Integer
+    Public BannerSizeMode As Integer
+    Public ToolbarStyle As Integer
+    Public ToolTipsOn As Boolean
+    Public ZoomLevel As Integer
+
+    Public ChartStyle As Integer
+    Public ChartCounter As Integer
+    Public ChartLegendMode As Integer
+    Public ChartAxisMode As Integer
+    Public ChartGridLines As Boolean
+    Public ChartBorder As Boolean
+    Public ChartShadow As Boolean
+    Public ChartLineWidth As Integer
+    Public ChartFontName As String
+    Public ChartNumberFormat As String
+    Public ChartWidth As Double
+    Public ChartHeight As Double
+    Public ChartColorScheme As Integer
+    Public ChartMarkerSize As Double
+    Public ChartPointCount As Integer
+    ''' <summary>Powers of ten: MinScale is 10 ^ MinExponent, MaxScale 10 ^ MaxExponent.</summary>
+    Public MinExponent As Double
+    Public MaxExponent As Double
+    Public MinScale As Double
+    Public MaxScale As Double
+    Public AxisMinimum As Double
+    Public AxisMaximum As Double
+    Public AxisStep As Double
+    Public LabelAngle As Double
+    Public LabelOffset As Double
+    Public MarginLeft As Double
+    Public MarginRight As Double
+    Public MarginTop As Double
+    Public MarginBottom As Double
+    Public TickLength As Double
+    Public TickCount As Integer
+
+    Public PrintOrientation As Integer
+    Public PrintCopies As Integer
+    Public PrintHeader As Boolean
+    Public PrintScale As Double
+#End Region
+
 End Module

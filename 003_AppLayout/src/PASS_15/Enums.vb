@@ -244,6 +244,7 @@ Public Module Enums
         List
         Series
         Spreadsheet
+        [Single]
     End Enum
 
     ''' <summary>Direction of the alternative; Up, Down and TwoSided give tail types 1, 2 and 3.</summary>
@@ -265,38 +266,31 @@ Public Module Enums
         OneSidedLeft = 2
     End Enum
 
-    ''' <summary>Direction of a non-inferiority or superiority hypothesis.</summary>
-    Public Enum _AltHypoDirection3
-        Higher = 1
-        Lower = 2
-    End Enum
-
     ''' <summary>Procedure numbers (the Pass number of a panel).</summary>
     Public Enum ProcedureId
         P157_MultComp = 157
         P185_WilliamsTest = 185
     End Enum
 
-    ''' <summary>How the second group is entered: as N2 or through the ratio R (the reports test UseR = 2).</summary>
-    Public Enum _UseRType
-        N2 = 1
-        R = 2
+    ''' <summary>The files name no value of these five enums yet; each field starts at NotSet.</summary>
+    Public Enum _AltHypoDirection3
+        NotSet = 0
     End Enum
 
-    ''' <summary>Direction in which a ratio is searched.</summary>
+    Public Enum _UseRType
+        NotSet = 0
+    End Enum
+
     Public Enum _Search
-        Up = 1
-        Down = 2
+        NotSet = 0
     End Enum
 
     Public Enum _SampleSizeType
-        Individual = 1
-        Total = 2
+        NotSet = 0
     End Enum
 
     Public Enum _PlotDataInputType
-        Rows = 1
-        Columns = 2
+        NotSet = 0
     End Enum
 
     ''' <summary>
