@@ -2,9 +2,8 @@ Module CatalogBuilder
     ''' <summary>The procedure catalogue that Build fills at startup.</summary>
     Public Catalog As ReportModule.ItemCollection
 
-    ''' <summary>Fills Catalog anew, so a second call does not double the roll-up text.</summary>
+    ''' <summary>Fills Catalog. PopulateCatalog resizes its groups first, so a second call starts afresh.</summary>
     Public Sub Build()
-        Catalog = New ReportModule.ItemCollection
         PopulateCatalog(Catalog, False)
     End Sub
 
