@@ -44,7 +44,7 @@ namespace Extreme
             }
             if (!(left || side == MatrixOperationSide.Right)) info = -(1);
             else if (!(upper || uplo == MatrixTriangle.Lower)) info = -(2);
-            else if (!(trans == TransposeOperation.NoTranspose || trans == TransposeOperation.ConjugateTranspose)) info = -(3);
+            else if (!(trans == TransposeOperation.None || trans == TransposeOperation.ConjugateTranspose)) info = -(3);
             else if (!(rowCount >= 0)) info = -(4);
             else if (!(columnCount >= 0)) info = -(5);
             else if (!(lda >= Math.Max(1, nq))) info = -(7);

@@ -14,10 +14,6 @@ internal interface ITriangularDoubleStorage:IDoubleStorage {
     Extreme.Mathematics.MatrixTriangle Triangle { get; }
 }
 
-internal enum TransposeOperation:int {
-    None = 0,
-    Transpose = 1
-}
 internal interface IMatrixDimensions {
 	int RowCount { get; }
 	int ColumnCount { get; }

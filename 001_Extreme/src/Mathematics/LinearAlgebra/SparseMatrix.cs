@@ -748,7 +748,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             SparseMatrix result;
 
             // If this matrix is sparse, we'll use it as values as well
-            if(transposeA == TransposeOperation.NoTranspose ||
+            if(transposeA == TransposeOperation.None ||
                 transposeA == TransposeOperation.Conjugate)
             {
                 result = (SparseMatrix)this.Clone();
@@ -758,7 +758,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 
             // Only the nonzeros of the other matrix are visited, so the cost scales with
             // mat.NonzeroCount rather than with the full size.
-            if(transposeB == TransposeOperation.NoTranspose ||
+            if(transposeB == TransposeOperation.None ||
                 transposeB == TransposeOperation.Conjugate)
             {
                 foreach(RowColumnValueTriplet nzc in mat.NonzeroComponents)

@@ -391,7 +391,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 				// With a unit diagonal the main diagonal is not stored, so copying starts one
 				// diagonal away from it. Each source diagonal is then shifted toward the main
 				// diagonal by one position in the result.
-				int offset = unitDiagonal == MatrixDiagonal.Unit ? 1 : 0;
+				int offset = unitDiagonal == MatrixDiagonal.UnitDiagonal ? 1 : 0;
 
 				if (triangleMode == MatrixTriangle.Lower)
 				{

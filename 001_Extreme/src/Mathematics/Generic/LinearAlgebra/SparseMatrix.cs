@@ -555,13 +555,13 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             SparseMatrix<T> sparseMatrix;
             // Conjugate is treated the same as NoTranspose here, so no conjugation is applied to
             // either operand.
-            if (leftOperation == TransposeOperation.NoTranspose ||
+            if (leftOperation == TransposeOperation.None ||
                 leftOperation == TransposeOperation.Conjugate)
                 sparseMatrix = (SparseMatrix<T>)Clone();
             else
                 sparseMatrix = (SparseMatrix<T>)Transpose();
 
-            if (rightOperation == TransposeOperation.NoTranspose ||
+            if (rightOperation == TransposeOperation.None ||
                 rightOperation == TransposeOperation.Conjugate)
             {
                 // Each nonzero of other is added through AddAt, which goes through SetValue. A
