@@ -39,7 +39,7 @@ namespace Extreme
 
         public static void ThrowInvalidOperation(string methodName)
         {
-            string message = FBB.O(methodName);
+            string message = StringResources.GetString(methodName);
             throw new InvalidOperationException(message);
         }
 
@@ -60,7 +60,7 @@ namespace Extreme
 
         public static void ThrowNoSample()
         {
-            throw new InvalidOperationException(FBB.O("testOneNoSample"));
+            throw new InvalidOperationException(StringResources.GetString("testOneNoSample"));
         }
     }
 

@@ -67,6 +67,14 @@ namespace Extreme.Collections
         }
 
         /// <summary>
+        /// The whole array from its first element; a null array gives a view of no array.
+        /// </summary>
+        public static implicit operator Array1D<T>(T[] values)
+        {
+            return new Array1D<T>(values, 0);
+        }
+
+        /// <summary>
         /// The conversion keeps the offset and uses a stride of 1.
         /// </summary>
         public static implicit operator ArraySlice<T>(Array1D<T> array)

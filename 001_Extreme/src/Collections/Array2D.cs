@@ -246,6 +246,15 @@ namespace Extreme.Collections
         }
 
         /// <summary>
+        /// Returns a view of a copy of the whole underlying array, with the same offset and
+        /// leading dimension.
+        /// </summary>
+        public Array2D<T> Clone()
+        {
+            return new Array2D<T>(this.values == null ? null : (T[])this.values.Clone(), this.offset, this.leadingDimension);
+        }
+
+        /// <summary>
         /// The array is null, so IsEmpty is true, while the requested leading dimension is kept.
         /// </summary>
         public static Array2D<T> CreateEmpty(int leadingDimension)

@@ -147,11 +147,12 @@ namespace Extreme.Collections
             return new Array1D<T>(this.values, this.Offset);
         }
 
+        /// <summary>
+        /// The columns of the result are leadingDimension elements apart. Callers pass the stride
+        /// to view a strided slice as a matrix with one row.
+        /// </summary>
         public Array2D<T> AsArray2D(int leadingDimension)
         {
-            // Only a contiguous slice can be reinterpreted as a matrix.
-            if (this.Stride != 1)
-                throw new System.InvalidOperationException();
             return new Array2D<T>(this.values, this.offset, leadingDimension);
         }
     }

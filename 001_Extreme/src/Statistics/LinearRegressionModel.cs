@@ -644,10 +644,10 @@ namespace Extreme.Statistics
             double totalSumOfSquares = NoIntercept ? dependent.SumOfSquares : dependent.PopulationVariance * dependent.Length;
 
             // The model and total degrees of freedom leave out the intercept entry.
-            SetAnovaModelRow(0, FBB.O("cRegression"), selectedCount - first, totalSumOfSquares - residualSumOfSquares);
+            SetAnovaModelRow(0, StringResources.GetString("cRegression"), selectedCount - first, totalSumOfSquares - residualSumOfSquares);
 
-            SetAnovaRow(AnovaRowType.Error, FBB.O("cResidual"), degreesOfFreedom, residualSumOfSquares);
-            SetAnovaRow(AnovaRowType.Total, FBB.O("cTotal"), degreesOfFreedom + selectedCount - first, totalSumOfSquares);
+            SetAnovaRow(AnovaRowType.Error, StringResources.GetString("cResidual"), degreesOfFreedom, residualSumOfSquares);
+            SetAnovaRow(AnovaRowType.Total, StringResources.GetString("cTotal"), degreesOfFreedom + selectedCount - first, totalSumOfSquares);
             dsb();
         }
         #endregion
@@ -757,7 +757,7 @@ namespace Extreme.Statistics
             // A model needs at least one parameter, counting the intercept, and at least as many
             // observations as parameters.
             if (parameterCount == 0)
-                throw new System.InvalidOperationException(FBB.O("glmNoVariable"));
+                throw new System.InvalidOperationException(StringResources.GetString("glmNoVariable"));
             if (observationCount < parameterCount)
                 throw new InsufficientDataException(parameterCount, observationCount);
 
@@ -928,7 +928,7 @@ namespace Extreme.Statistics
         {
             if (!Computed) throw Model.YF();
             // The order must be at least 1 and less than the residual count.
-            FY.O(order, 1, "order");
+            ArgumentCheck.AtLeast(order, 1, "order");
             if (order >= Residuals.Length)
                 throw new System.InvalidOperationException(
                     "The order must be less than the number of observations.");
@@ -1170,7 +1170,7 @@ namespace Extreme.Statistics
             if (hasConstantColumn) columnCount++;
 
             if (parameterCount == 0)
-                throw new System.InvalidOperationException(FBB.O("glmNoVariable"));
+                throw new System.InvalidOperationException(StringResources.GetString("glmNoVariable"));
             if (observationCount < parameterCount)
                 throw new InsufficientDataException(parameterCount, observationCount);
 
@@ -1775,12 +1775,12 @@ namespace Extreme.Statistics
 
             // The model degrees of freedom count all the independent variables, whether or not the
             // fit was rank deficient.
-            SetAnovaModelRow(0, FBB.O("cRegression"),
+            SetAnovaModelRow(0, StringResources.GetString("cRegression"),
                 IndependentVariables.Count, totalSumOfSquares - residualSumOfSquares);
 
-            SetAnovaRow(AnovaRowType.Error, FBB.O("cResidual"),
+            SetAnovaRow(AnovaRowType.Error, StringResources.GetString("cResidual"),
                 degreesOfFreedom, residualSumOfSquares);
-            SetAnovaRow(AnovaRowType.Total, FBB.O("cTotal"),
+            SetAnovaRow(AnovaRowType.Total, StringResources.GetString("cTotal"),
                 degreesOfFreedom + IndependentVariables.Count, totalSumOfSquares);
         }
         /// <summary>

@@ -25,7 +25,7 @@ namespace Extreme.Statistics
         /// <returns>The sum of the values.</returns>
         public static double Sum(IEnumerable<double> data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             double sum = 0;
 
             foreach (double value in data)
@@ -41,7 +41,7 @@ namespace Extreme.Statistics
         /// <returns>The sum of the values.</returns>
         public static double Sum(double[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             double sum = 0;
 
             for (int i = 0; i < data.Length; i++)
@@ -57,7 +57,7 @@ namespace Extreme.Statistics
         /// <returns>The sum of the values.</returns>
         public static long Sum(int[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             // A long accumulator keeps sums of many large int values from wrapping.
             long sum = 0;
 
@@ -74,7 +74,7 @@ namespace Extreme.Statistics
         /// <returns>The sum of the values.</returns>
         public static double Sum(Vector data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return data.Sum();
         }
 
@@ -85,7 +85,7 @@ namespace Extreme.Statistics
         /// <returns>The sum of the values.</returns>
         public static double Sum(NumericalVariable data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return data.Sum;
         }
 
@@ -96,7 +96,7 @@ namespace Extreme.Statistics
         /// <returns>The arithmetic mean of the values.</returns>
         public static double Mean(IEnumerable<double> data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             double total = 0;
             int n = 0;
             foreach (double value in data)
@@ -115,7 +115,7 @@ namespace Extreme.Statistics
         /// <returns>The arithmetic mean of the values.</returns>
         public static double Mean(double[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.Length == 0)
                 return double.NaN;
@@ -130,7 +130,7 @@ namespace Extreme.Statistics
         /// <returns>The arithmetic mean of the values.</returns>
         public static double Mean(int[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.Length == 0)
                 return double.NaN;
@@ -145,7 +145,7 @@ namespace Extreme.Statistics
         /// <returns>The arithmetic mean of the values.</returns>
         public static DateTime Mean(DateTime[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             // An empty array maps to DateTime.MinValue, because DateTime has no NaN.
             if (data.Length == 0)
@@ -167,7 +167,7 @@ namespace Extreme.Statistics
         /// <returns>The arithmetic mean of the values.</returns>
         public static double Mean(Vector data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.Length == 0)
                 return double.NaN;
@@ -182,7 +182,7 @@ namespace Extreme.Statistics
         /// <returns>The arithmetic mean of the values.</returns>
         public static double Mean(NumericalVariable data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return data.Mean;
         }
 
@@ -193,7 +193,7 @@ namespace Extreme.Statistics
         /// <returns>A vector containing the means along each row.</returns>
         public static DenseVector RowMeans(Matrix data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             // With no columns a row mean is undefined, so each entry is NaN.
             if (data.ColumnCount == 0)
@@ -211,7 +211,7 @@ namespace Extreme.Statistics
         /// <returns>A vector containing the means along each column.</returns>
         public static DenseVector ColumnMeans(Matrix data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.RowCount == 0)
                 return new ConstantVector(data.ColumnCount, double.NaN).ToDenseVector();
@@ -227,7 +227,7 @@ namespace Extreme.Statistics
         /// <returns>The geometric mean.</returns>
         public static double GeometricMean(double[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             const double magnitude = 1099511627776d;
             const double reciprocal = 1 / magnitude;
             // An empty input yields 1, the neutral element of a product, rather than NaN.
@@ -244,7 +244,7 @@ namespace Extreme.Statistics
             for (int i = 1; i < data.Length; ++i)
             {
                 double value = data[i];
-                if (value < 0.0) GY.V(FBB.O("notAllPositiveOrZero"));
+                if (value < 0.0) GY.V(StringResources.GetString("notAllPositiveOrZero"));
                 if (value == 0.0) return 0.0;
                 total *= value;
                 while (total < reciprocal)
@@ -276,7 +276,7 @@ namespace Extreme.Statistics
         /// <returns>The geometric mean.</returns>
         public static double GeometricMean(int[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             // Uses the same 2^40 range-keeping scheme as the double[] overload. Each integer is
             // widened to double before it is multiplied in.
             const double magnitude = 1099511627776d;
@@ -291,7 +291,7 @@ namespace Extreme.Statistics
                 return 0.0;
             for (int i = 1; i < data.Length; ++i)
             {
-                if (data[i] < 0) GY.V(FBB.O("notAllPositiveOrZero"));
+                if (data[i] < 0) GY.V(StringResources.GetString("notAllPositiveOrZero"));
                 if (data[i] == 0) return 0.0;
                 total *= data[i];
                 while (total < reciprocal)
@@ -321,7 +321,7 @@ namespace Extreme.Statistics
         /// <returns>The geometric mean.</returns>
         public static double GeometricMean(Vector data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             // Uses the same 2^40 range-keeping scheme as the double[] overload.
             const double magnitude = 1099511627776d;
             const double reciprocal = 1 / magnitude;
@@ -335,7 +335,7 @@ namespace Extreme.Statistics
                 return 0.0;
             for (int i = 1; i < data.Length; ++i)
             {
-                if (data[i] < 0.0) GY.V(FBB.O("notAllPositiveOrZero"));
+                if (data[i] < 0.0) GY.V(StringResources.GetString("notAllPositiveOrZero"));
                 if (data[i] == 0.0) return 0.0;
                 total *= data[i];
                 while (total < reciprocal)
@@ -365,7 +365,7 @@ namespace Extreme.Statistics
         /// <returns>The geometric mean.</returns>
         public static double GeometricMean(NumericalVariable data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return data.GetGeometricMean();
         }
 
@@ -376,7 +376,7 @@ namespace Extreme.Statistics
         /// <returns>The harmonic mean.</returns>
         public static double HarmonicMean(double[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             // An empty input gives 1, as GeometricMean does.
             if (data.Length == 0)
@@ -397,7 +397,7 @@ namespace Extreme.Statistics
         /// <returns>The harmonic mean.</returns>
         public static double HarmonicMean(int[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.Length == 0)
                 return 1.0;
@@ -416,7 +416,7 @@ namespace Extreme.Statistics
         /// <returns>The harmonic mean.</returns>
         public static double HarmonicMean(Vector data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.Length == 0)
                 return 1.0;
@@ -435,7 +435,7 @@ namespace Extreme.Statistics
         /// <returns>The harmonic mean.</returns>
         public static double HarmonicMean(NumericalVariable data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return data.GetHarmonicMean();
         }
 
@@ -447,7 +447,7 @@ namespace Extreme.Statistics
         /// <returns>The trimmed mean.</returns>
         public static double TrimmedMean(double[] data, double percent)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             // At or below 0 percent nothing is trimmed, and the plain mean is returned. At or
             // above 100 percent the median is returned.
             if (percent <= 0d)
@@ -490,7 +490,7 @@ namespace Extreme.Statistics
         /// <returns>The trimmed mean.</returns>
         public static double TrimmedMean(int[] data, double percent)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.Length == 0)
                 return double.NaN;
@@ -530,7 +530,7 @@ namespace Extreme.Statistics
         /// <returns>The trimmed mean.</returns>
         public static DateTime TrimmedMean(DateTime[] data, double percent)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.Length == 0)
                 return DateTime.MinValue;
@@ -565,7 +565,7 @@ namespace Extreme.Statistics
         /// <returns>The trimmed mean.</returns>
         public static double TrimmedMean(Vector data, double percent)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.Length == 0)
                 return double.NaN;
@@ -605,7 +605,7 @@ namespace Extreme.Statistics
         /// <returns>The trimmed mean.</returns>
         public static double TrimmedMean(NumericalVariable data, double percent)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return data.GetTrimmedMean(percent);
         }
 
@@ -620,7 +620,7 @@ namespace Extreme.Statistics
         /// </remarks>
         public static double Median(double[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.Length == 0)
                 return double.NaN;
@@ -650,7 +650,7 @@ namespace Extreme.Statistics
         /// </remarks>
         public static double Median(int[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             // Unlike the double overloads, an empty int array gives 0 rather than NaN.
             if (data.Length == 0)
@@ -678,7 +678,7 @@ namespace Extreme.Statistics
         /// </remarks>
         public static double Median(Vector data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.Length == 0)
                 return double.NaN;
@@ -707,7 +707,7 @@ namespace Extreme.Statistics
         /// </remarks>
         public static double Median(NumericalVariable variable)
         {
-            FY.O(variable, "variable");
+            ArgumentCheck.NotNull(variable, "variable");
             return variable.Median;
         }
 
@@ -722,7 +722,7 @@ namespace Extreme.Statistics
         /// <returns>The the sum of squares.</returns>
         public static double SumOfSquares(IEnumerable<double> data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             double total = 0;
 
             foreach (double value in data)
@@ -738,7 +738,7 @@ namespace Extreme.Statistics
         /// <returns>The the sum of squares.</returns>
         public static double SumOfSquares(double[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             double total = 0;
 
             for (int i = 0; i < data.Length; i++)
@@ -754,7 +754,7 @@ namespace Extreme.Statistics
         /// <returns>The the sum of squares.</returns>
         public static double SumOfSquares(int[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             // Each value is widened to long before squaring, so squares up to about 4.6e18 do not
             // overflow int.
             long total = 0;
@@ -772,7 +772,7 @@ namespace Extreme.Statistics
         /// <returns>The the sum of squares.</returns>
         public static double SumOfSquares(Vector data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return data.NormSquared();
         }
 
@@ -783,7 +783,7 @@ namespace Extreme.Statistics
         /// <returns>The the sum of squares.</returns>
         public static double SumOfSquares(NumericalVariable data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return data.SumOfSquares;
         }
 
@@ -794,7 +794,7 @@ namespace Extreme.Statistics
         /// <returns>The variance.</returns>
         public static double PopulationVariance(IEnumerable<double> data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             // One-pass running update. m is the mean and s is the population variance of the
             // values seen so far. NaN values are skipped and do not count towards n.
@@ -854,7 +854,7 @@ namespace Extreme.Statistics
         /// <returns>The variance.</returns>
         public static double PopulationVariance(double[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             // An empty array returns NaN, and a single element returns +Infinity, before the loop
             // runs. This matches the n = 1 marker used inside the loop.
@@ -912,7 +912,7 @@ namespace Extreme.Statistics
         /// <returns>The variance.</returns>
         public static double PopulationVariance(int[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.Length == 0)
                 return double.NaN;
@@ -968,7 +968,7 @@ namespace Extreme.Statistics
         /// <returns>The variance.</returns>
         public static double PopulationVariance(Vector data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.Length == 0)
                 return double.NaN;
@@ -1023,7 +1023,7 @@ namespace Extreme.Statistics
         /// <returns>The population variance.</returns>
         public static double PopulationVariance(NumericalVariable data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return data.PopulationVariance;
         }
 
@@ -1047,7 +1047,7 @@ namespace Extreme.Statistics
         public static double PopulationStandardDeviation(
           IEnumerable<double> data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return Math.Sqrt(PopulationVariance(data));
         }
 
@@ -1070,7 +1070,7 @@ namespace Extreme.Statistics
         /// </remarks>
         public static double PopulationStandardDeviation(double[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return Math.Sqrt(PopulationVariance(data));
         }
 
@@ -1093,7 +1093,7 @@ namespace Extreme.Statistics
         /// </remarks>
         public static double PopulationStandardDeviation(int[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return Math.Sqrt(PopulationVariance(data));
         }
 
@@ -1116,7 +1116,7 @@ namespace Extreme.Statistics
         /// </remarks>
         public static TimeSpan PopulationStandardDeviation(DateTime[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             double sum = 0;
             double sumOfSquares = 0;
@@ -1150,7 +1150,7 @@ namespace Extreme.Statistics
         /// </remarks>
         public static double PopulationStandardDeviation(Vector data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return Math.Sqrt(PopulationVariance(data));
         }
 
@@ -1173,7 +1173,7 @@ namespace Extreme.Statistics
         /// </remarks>
         public static double PopulationStandardDeviation(NumericalVariable data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return data.PopulationStandardDeviation;
         }
 
@@ -1196,7 +1196,7 @@ namespace Extreme.Statistics
         /// </remarks>
         public static TimeSpan PopulationStandardDeviation(DateTimeVariable data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return data.PopulationStandardDeviation;
         }
 
@@ -1214,7 +1214,7 @@ namespace Extreme.Statistics
         /// </remarks>
         public static double Variance(IEnumerable<double> data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             // Same running recurrence as PopulationVariance. The last step converts the population
             // value to the sample estimate.
@@ -1273,7 +1273,7 @@ namespace Extreme.Statistics
         /// </remarks>
         public static double Variance(double[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             // Empty returns NaN and one element returns +Infinity, matching the markers used by
             // the matrix row and column overloads.
@@ -1337,7 +1337,7 @@ namespace Extreme.Statistics
         /// </remarks>
         public static double Variance(int[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.Length == 0)
                 return double.NaN;
@@ -1399,7 +1399,7 @@ namespace Extreme.Statistics
         /// </remarks>
         public static double Variance(Vector data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.Length == 0)
                 return double.NaN;
@@ -1454,7 +1454,7 @@ namespace Extreme.Statistics
         /// <returns>The variance.</returns>
         public static double Variance(NumericalVariable data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return data.Variance;
         }
 
@@ -1466,7 +1466,7 @@ namespace Extreme.Statistics
         /// <exception cref="ArgumentNullException"><paramref name="data"/> is <see langword="null"/>.</exception>
         public static DenseVector RowVariances(Matrix data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             // The empty and single-column cases give the same NaN and +Infinity markers as
             // Variance, for every row at once.
             if (data.ColumnCount == 0)
@@ -1492,7 +1492,7 @@ namespace Extreme.Statistics
         /// <exception cref="ArgumentNullException"><paramref name="data"/> is <see langword="null"/>.</exception>
         public static DenseVector ColumnVariances(Matrix data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             // With one observation per column, every column variance is the +Infinity marker.
             if (data.RowCount == 0)
                 return new ConstantVector(data.ColumnCount, double.NaN).ToDenseVector();
@@ -1527,7 +1527,7 @@ namespace Extreme.Statistics
         /// </remarks>
         public static double StandardDeviation(IEnumerable<double> data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return Math.Sqrt(Variance(data));
         }
 
@@ -1549,7 +1549,7 @@ namespace Extreme.Statistics
         /// </remarks>
         public static double StandardDeviation(double[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return Math.Sqrt(Variance(data));
         }
 
@@ -1571,7 +1571,7 @@ namespace Extreme.Statistics
         /// </remarks>
         public static double StandardDeviation(int[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return Math.Sqrt(Variance(data));
         }
 
@@ -1582,7 +1582,7 @@ namespace Extreme.Statistics
         /// <returns>The standard deviation of the values in <c>data</c>.</returns>
         public static TimeSpan StandardDeviation(DateTime[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             double sum = 0;
             double sumOfSquares = 0;
@@ -1614,7 +1614,7 @@ namespace Extreme.Statistics
         /// </remarks>
         public static double StandardDeviation(Vector data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return Math.Sqrt(Variance(data));
         }
 
@@ -1636,7 +1636,7 @@ namespace Extreme.Statistics
         /// </remarks>
         public static double StandardDeviation(NumericalVariable data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return data.StandardDeviation;
         }
 
@@ -1658,7 +1658,7 @@ namespace Extreme.Statistics
         /// </remarks>
         public static TimeSpan StandardDeviation(DateTimeVariable data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return data.StandardDeviation;
         }
 
@@ -1670,7 +1670,7 @@ namespace Extreme.Statistics
         /// <exception cref="ArgumentNullException"><paramref name="data"/> is <see langword="null"/>.</exception>
         public static DenseVector RowStandardDeviations(Matrix data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (data.ColumnCount == 0)
                 return new ConstantVector(data.RowCount, double.NaN).ToDenseVector();
 
@@ -1694,7 +1694,7 @@ namespace Extreme.Statistics
         /// <exception cref="ArgumentNullException"><paramref name="data"/> is <see langword="null"/>.</exception>
         public static DenseVector ColumnStandardDeviations(Matrix data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (data.RowCount == 0)
                 return new ConstantVector(data.ColumnCount, double.NaN).ToDenseVector();
 
@@ -1717,7 +1717,7 @@ namespace Extreme.Statistics
         /// <returns>The root mean square.</returns>
         public static double RootMeanSquare(double[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (data.Length == 0)
                 return 0d;
             return Math.Sqrt(SumOfSquares(data) / data.Length);
@@ -1730,7 +1730,7 @@ namespace Extreme.Statistics
         /// <returns>The root mean square.</returns>
         public static double RootMeanSquare(int[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (data.Length == 0)
                 return 0d;
             return Math.Sqrt(SumOfSquares(data) / data.Length);
@@ -1743,7 +1743,7 @@ namespace Extreme.Statistics
         /// <returns>The root mean square.</returns>
         public static TimeSpan RootMeanSquare(DateTime[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (data.Length == 0)
                 return TimeSpan.Zero;
 
@@ -1765,7 +1765,7 @@ namespace Extreme.Statistics
         /// <returns>The root mean square.</returns>
         public static double RootMeanSquare(Vector data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (data.Length == 0)
                 return 0d;
             return Math.Sqrt(SumOfSquares(data) / data.Length);
@@ -1778,7 +1778,7 @@ namespace Extreme.Statistics
         /// <returns>The root mean square.</returns>
         public static double RootMeanSquare(NumericalVariable data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return data.RootMeanSquare;
         }
 
@@ -1796,7 +1796,7 @@ namespace Extreme.Statistics
         /// <returns>The maximum item.</returns>
         public static T Max<T>(IList<T> data, IComparer<T> comparer)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             // An empty list returns default(T), for example null or 0, instead of throwing.
             if (data.Count == 0)
                 return default(T);
@@ -1822,7 +1822,7 @@ namespace Extreme.Statistics
         /// <returns>The maximum item.</returns>
         public static T Max<T>(IList<T> data) where T : IComparable<T>
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (data.Count == 0)
                 return default(T);
 
@@ -1846,7 +1846,7 @@ namespace Extreme.Statistics
         /// <returns>The maximum.</returns>
         public static double Max(double[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (data.Length == 0)
                 return double.NaN;
 
@@ -1869,7 +1869,7 @@ namespace Extreme.Statistics
         /// <returns>The maximum.</returns>
         public static int Max(int[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (data.Length == 0)
                 return 0;
 
@@ -1892,7 +1892,7 @@ namespace Extreme.Statistics
         /// <returns>The maximum.</returns>
         public static DateTime Max(DateTime[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             // Dates have no "missing" value, so an empty array is reported through GY.O instead of
             // returning a marker.
             if (data.Length == 0)
@@ -1916,7 +1916,7 @@ namespace Extreme.Statistics
         /// <returns>The maximum.</returns>
         public static double Max(Vector data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return data.Max();
         }
 
@@ -1927,7 +1927,7 @@ namespace Extreme.Statistics
         /// <returns>The maximum.</returns>
         public static double Max(NumericalVariable data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return data.Maximum;
         }
 
@@ -1940,7 +1940,7 @@ namespace Extreme.Statistics
         /// <returns>The minimum item.</returns>
         public static T Min<T>(IList<T> data, IComparer<T> comparer)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             // An empty list returns default(T). Only a strictly smaller item replaces the minimum,
             // so the first of several equal minima wins.
             if (data.Count == 0)
@@ -1965,7 +1965,7 @@ namespace Extreme.Statistics
         /// <returns>The minimum item.</returns>
         public static T Min<T>(IList<T> data) where T : IComparable<T>
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (data.Count == 0)
                 return default(T);
 
@@ -1990,7 +1990,7 @@ namespace Extreme.Statistics
         /// <returns>The minimum.</returns>
         public static double Min(double[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (data.Length == 0)
                 return double.NaN;
 
@@ -2013,7 +2013,7 @@ namespace Extreme.Statistics
         /// <returns>The minimum.</returns>
         public static int Min(int[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (data.Length == 0)
                 return 0;
 
@@ -2036,7 +2036,7 @@ namespace Extreme.Statistics
         /// <returns>The minimum.</returns>
         public static DateTime Min(DateTime[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (data.Length == 0)
                 GY.O();
 
@@ -2058,7 +2058,7 @@ namespace Extreme.Statistics
         /// <returns>The minimum.</returns>
         public static double Min(Vector data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return data.Min();
         }
 
@@ -2069,7 +2069,7 @@ namespace Extreme.Statistics
         /// <returns>The minimum.</returns>
         public static double Min(NumericalVariable data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return data.Minimum;
         }
 
@@ -2084,7 +2084,7 @@ namespace Extreme.Statistics
         /// the second the maximum item.</returns>
         public static T[] MinMax<T>(IList<T> data, IComparer<T> comparer)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             // An empty list gives a pair of default(T) values.
             if (data.Count == 0)
                 return new T[2] { default(T), default(T) };
@@ -2112,7 +2112,7 @@ namespace Extreme.Statistics
         /// values.</returns>
         public static double[] MinMax(double[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (data.Length == 0)
                 return new double[2] { double.NaN, double.NaN };
 
@@ -2136,7 +2136,7 @@ namespace Extreme.Statistics
         /// and the second element is the maximum of the given values.</returns>
         public static int[] MinMax(int[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (data.Length == 0)
                 return new int[2] { int.MaxValue, int.MinValue };
 
@@ -2161,7 +2161,7 @@ namespace Extreme.Statistics
         /// values.</returns>
         public static DateTime[] MinMax(DateTime[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (data.Length == 0)
                 return new DateTime[2] { DateTime.MaxValue, DateTime.MinValue };
 
@@ -2186,7 +2186,7 @@ namespace Extreme.Statistics
         /// values.</returns>
         public static double[] MinMax(Vector data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return new double[2] { data.Min(), data.Max() };
         }
 
@@ -2199,7 +2199,7 @@ namespace Extreme.Statistics
         /// values.</returns>
         public static double[] MinMax(NumericalVariable data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return new double[2] { data.Minimum, data.Maximum };
         }
 
@@ -2211,7 +2211,7 @@ namespace Extreme.Statistics
         /// <c>data</c>.</returns>
         public static double Range(double[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (data.Length == 0)
                 return 0d;
 
@@ -2227,7 +2227,7 @@ namespace Extreme.Statistics
         /// <c>data</c>.</returns>
         public static int Range(int[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (data.Length == 0)
                 return 0;
 
@@ -2243,7 +2243,7 @@ namespace Extreme.Statistics
         /// <c>data</c>.</returns>
         public static TimeSpan Range(DateTime[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (data.Length == 0)
                 return TimeSpan.Zero;
 
@@ -2259,7 +2259,7 @@ namespace Extreme.Statistics
         /// <c>data</c>.</returns>
         public static double Range(Vector data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (data.Length == 0)
                 return 0d;
 
@@ -2275,7 +2275,7 @@ namespace Extreme.Statistics
         /// <c>data</c>.</returns>
         public static double Range(NumericalVariable data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return data.Range;
         }
 
@@ -2286,7 +2286,7 @@ namespace Extreme.Statistics
         /// <returns>The Inter Quartile Range of the points.</returns>
         public static double InterQuartileRange(double[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (data.Length == 0)
                 return 0d;
 
@@ -2303,7 +2303,7 @@ namespace Extreme.Statistics
         /// <returns>The Inter Quartile Range of the points.</returns>
         public static double InterQuartileRange(int[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (data.Length == 0)
                 return 0d;
 
@@ -2343,7 +2343,7 @@ namespace Extreme.Statistics
         /// <returns>The Inter Quartile Range of the points.</returns>
         public static TimeSpan InterQuartileRange(DateTime[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (data.Length == 0)
                 return TimeSpan.Zero;
 
@@ -2362,7 +2362,7 @@ namespace Extreme.Statistics
         /// <returns>The Inter Quartile Range of the points.</returns>
         public static double InterQuartileRange(Vector data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (data.Length == 0)
                 return 0d;
 
@@ -2377,7 +2377,7 @@ namespace Extreme.Statistics
         /// <returns>The Inter Quartile Range of the points.</returns>
         public static double InterQuartileRange(NumericalVariable data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return data.GetInterQuartileRange();
         }
 
@@ -2389,7 +2389,7 @@ namespace Extreme.Statistics
         /// <returns>The percentile value of data.</returns>
         public static double Percentile(NumericalVariable data, int percent)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (!(percent >= 0 && percent <= 100))
                 throw new ArgumentOutOfRangeException("percent");
 
@@ -2430,7 +2430,7 @@ namespace Extreme.Statistics
         /// <returns>The percentile value of data.</returns>
         public static double Percentile(double[] data, int percent)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (!(percent >= 0 && percent <= 100))
                 throw new ArgumentOutOfRangeException("percent");
 
@@ -2463,7 +2463,7 @@ namespace Extreme.Statistics
         /// <returns>The percentile value of data.</returns>
         public static double Percentile(Vector data, int percent)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (!(percent >= 0 && percent <= 100))
                 throw new ArgumentOutOfRangeException("percent");
 
@@ -2494,8 +2494,8 @@ namespace Extreme.Statistics
         /// <returns>The percentile values of data.</returns>
         public static double[] Percentiles(NumericalVariable data, int[] percents)
         {
-            FY.O(data, "data");
-            FY.O(percents, "percents");
+            ArgumentCheck.NotNull(data, "data");
+            ArgumentCheck.NotNull(percents, "percents");
 
             // All requested percents are validated before any sorting work is done.
             for (int i = 0; i < percents.Length; i++)
@@ -2545,8 +2545,8 @@ namespace Extreme.Statistics
         /// <returns>The percentile value of data.</returns>
         public static double[] Percentiles(double[] data, int[] percents)
         {
-            FY.O(data, "data");
-            FY.O(percents, "percents");
+            ArgumentCheck.NotNull(data, "data");
+            ArgumentCheck.NotNull(percents, "percents");
 
             for (int i = 0; i < percents.Length; i++)
             {
@@ -2591,8 +2591,8 @@ namespace Extreme.Statistics
         /// <returns>The percentile value of data.</returns>
         public static double[] Percentiles(Vector data, int[] percents)
         {
-            FY.O(data, "data");
-            FY.O(percents, "percents");
+            ArgumentCheck.NotNull(data, "data");
+            ArgumentCheck.NotNull(percents, "percents");
 
             for (int i = 0; i < percents.Length; i++)
             {
@@ -2641,7 +2641,7 @@ namespace Extreme.Statistics
         /// <returns>The population skewness.</returns>
         public static double PopulationSkewness(double[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.Length == 0)
                 return double.NaN;
@@ -2674,7 +2674,7 @@ namespace Extreme.Statistics
         /// <returns>The population skewness.</returns>
         public static double PopulationSkewness(int[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.Length == 0)
                 return double.NaN;
@@ -2706,7 +2706,7 @@ namespace Extreme.Statistics
         /// <returns>The population skewness.</returns>
         public static double PopulationSkewness(Vector data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.Length == 0)
                 return double.NaN;
@@ -2738,7 +2738,7 @@ namespace Extreme.Statistics
         /// <returns>The population skewness.</returns>
         public static double PopulationSkewness(NumericalVariable data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return data.PopulationSkewness;
         }
 
@@ -2753,7 +2753,7 @@ namespace Extreme.Statistics
         /// <returns>The population kurtosis.</returns>
         public static double PopulationKurtosis(double[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.Length == 0)
                 return double.NaN;
@@ -2784,7 +2784,7 @@ namespace Extreme.Statistics
         /// <returns>The population kurtosis.</returns>
         public static double PopulationKurtosis(int[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.Length == 0)
                 return double.NaN;
@@ -2815,7 +2815,7 @@ namespace Extreme.Statistics
         /// <returns>The population kurtosis.</returns>
         public static double PopulationKurtosis(Vector data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.Length == 0)
                 return double.NaN;
@@ -2846,7 +2846,7 @@ namespace Extreme.Statistics
         /// <returns>The population kurtosis.</returns>
         public static double PopulationKurtosis(NumericalVariable data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return data.PopulationKurtosis;
         }
 
@@ -2861,7 +2861,7 @@ namespace Extreme.Statistics
         /// <returns>The sample skewness.</returns>
         public static double Skewness(double[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             // The bias correction divides by n - 2, so fewer than three values give NaN.
             if (data.Length < 3)
@@ -2894,7 +2894,7 @@ namespace Extreme.Statistics
         /// <returns>The sample skewness.</returns>
         public static double Skewness(int[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.Length < 3)
                 return double.NaN;
@@ -2926,7 +2926,7 @@ namespace Extreme.Statistics
         /// <returns>The sample skewness.</returns>
         public static double Skewness(Vector data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.Length < 3)
                 return double.NaN;
@@ -2958,7 +2958,7 @@ namespace Extreme.Statistics
         /// <returns>The sample skewness.</returns>
         public static double Skewness(NumericalVariable data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return data.Skewness;
         }
 
@@ -2973,7 +2973,7 @@ namespace Extreme.Statistics
         /// <returns>The unbiased kurtosis.</returns>
         public static double Kurtosis(double[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             // At least four values are required, because the sample correction involves (n - 2)(n
             // - 3).
@@ -3005,7 +3005,7 @@ namespace Extreme.Statistics
         /// <returns>The unbiased kurtosis.</returns>
         public static double Kurtosis(int[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.Length < 4)
                 return double.NaN;
@@ -3035,7 +3035,7 @@ namespace Extreme.Statistics
         /// <returns>The unbiased kurtosis.</returns>
         public static double Kurtosis(Vector data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.Length < 4)
                 return double.NaN;
@@ -3068,7 +3068,7 @@ namespace Extreme.Statistics
         /// <returns>The unbiased kurtosis.</returns>
         public static double Kurtosis(NumericalVariable data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return data.Kurtosis;
         }
 
@@ -3085,7 +3085,7 @@ namespace Extreme.Statistics
         /// <returns>The Moment.</returns>
         public static double Moment(double[] data, int degree)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (degree < 1)
                 throw new ArgumentOutOfRangeException("degree");
 
@@ -3108,7 +3108,7 @@ namespace Extreme.Statistics
         /// <returns>The Moment.</returns>
         public static double Moment(int[] data, int degree)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (degree < 1)
                 throw new ArgumentOutOfRangeException("degree");
 
@@ -3141,7 +3141,7 @@ namespace Extreme.Statistics
         /// <returns>The Moment.</returns>
         public static double Moment(Vector data, int degree)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (degree < 1)
                 throw new ArgumentOutOfRangeException("degree");
 
@@ -3172,7 +3172,7 @@ namespace Extreme.Statistics
         /// <returns>The Moment.</returns>
         public static double Moment(NumericalVariable data, int degree)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (degree < 1)
                 throw new ArgumentOutOfRangeException("degree");
 
@@ -3203,7 +3203,7 @@ namespace Extreme.Statistics
         /// <returns>The Moment.</returns>
         public static double CentralMoment(double[] data, int degree)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (degree < 1)
                 throw new ArgumentOutOfRangeException("degree");
 
@@ -3233,7 +3233,7 @@ namespace Extreme.Statistics
         /// <returns>The Moment.</returns>
         public static double CentralMoment(int[] data, int degree)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (degree < 1)
                 throw new ArgumentOutOfRangeException("degree");
 
@@ -3260,7 +3260,7 @@ namespace Extreme.Statistics
         /// <returns>The Moment.</returns>
         public static double CentralMoment(Vector data, int degree)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (degree < 1)
                 throw new ArgumentOutOfRangeException("degree");
 
@@ -3287,7 +3287,7 @@ namespace Extreme.Statistics
         /// <returns>The Moment.</returns>
         public static double CentralMoment(NumericalVariable data, int degree)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (degree < 1)
                 throw new ArgumentOutOfRangeException("degree");
 
@@ -3317,8 +3317,8 @@ namespace Extreme.Statistics
         /// <returns>The covariance.</returns>
         public static double Covariance(double[] data1, double[] data2)
         {
-            FY.O(data1, "data1");
-            FY.O(data2, "data2");
+            ArgumentCheck.NotNull(data1, "data1");
+            ArgumentCheck.NotNull(data2, "data2");
             if (data1.Length != data2.Length)
                 throw new DimensionMismatchException(DimensionType.Length, "data1",
                    DimensionType.Length, "data2");
@@ -3350,8 +3350,8 @@ namespace Extreme.Statistics
         /// <returns>The covariance.</returns>
         public static double Covariance(Vector data1, Vector data2)
         {
-            FY.O(data1, "data1");
-            FY.O(data2, "data2");
+            ArgumentCheck.NotNull(data1, "data1");
+            ArgumentCheck.NotNull(data2, "data2");
             if (data1.Length != data2.Length)
                 throw new DimensionMismatchException(DimensionType.Length, "data1",
                    DimensionType.Length, "data2");
@@ -3383,7 +3383,7 @@ namespace Extreme.Statistics
         /// <returns>An <m>n</m> x <m>n</m> covariance matrix.</returns>
         public static SymmetricMatrix CovarianceMatrix(Matrix matrix, MultipleMissingValueAction missingValueAction)
         {
-            FY.O(matrix, "matrix");
+            ArgumentCheck.NotNull(matrix, "matrix");
             switch (missingValueAction)
             {
                 case MultipleMissingValueAction.Ignore:
@@ -3424,8 +3424,8 @@ namespace Extreme.Statistics
         /// <returns>The covariance.</returns>
         private static double Covariance(IList<double> data1, double mean1, IList<double> data2, double mean2)
         {
-            FY.O(data1, "data1");
-            FY.O(data2, "data2");
+            ArgumentCheck.NotNull(data1, "data1");
+            ArgumentCheck.NotNull(data2, "data2");
             if (data1.Count != data2.Count)
                 throw new DimensionMismatchException(DimensionType.Length, "data1",
                    DimensionType.Length, "data2");
@@ -3457,8 +3457,8 @@ namespace Extreme.Statistics
         /// <returns>The covariance.</returns>
         public static double Covariance(NumericalVariable variable1, NumericalVariable variable2)
         {
-            FY.O(variable1, "variable1");
-            FY.O(variable2, "variable2");
+            ArgumentCheck.NotNull(variable1, "variable1");
+            ArgumentCheck.NotNull(variable2, "variable2");
             if (variable1.Length != variable2.Length)
                 throw new DimensionMismatchException(DimensionType.Length, "variable1",
                    DimensionType.Length, "variable2");
@@ -3474,7 +3474,7 @@ namespace Extreme.Statistics
         /// <returns>An <m>n</m> x <m>n</m> covariance matrix.</returns>
         public static SymmetricMatrix CovarianceMatrix(Matrix matrix)
         {
-            FY.O(matrix, "matrix");
+            ArgumentCheck.NotNull(matrix, "matrix");
 
             // Implementation
             //
@@ -3505,7 +3505,7 @@ namespace Extreme.Statistics
         /// </remarks>
         public static SymmetricMatrix CovarianceMatrix(NumericalVariable[] variables)
         {
-            FY.O(variables, "variables");
+            ArgumentCheck.NotNull(variables, "variables");
             // No variables give a 0×0 matrix. A single variable gives a 1×1 matrix holding its
             // variance.
             if (variables.Length == 0)
@@ -3513,7 +3513,7 @@ namespace Extreme.Statistics
             if (variables.Length == 1)
             {
                 if (variables[0] == null)
-                    throw new ArgumentException(FBB.O("notAllNotNull"));
+                    throw new ArgumentException(StringResources.GetString("notAllNotNull"));
                 var result0 = Matrix.CreateSymmetric(1);
                 result0[0, 0] = variables[0].Variance;
                 return result0;
@@ -3525,11 +3525,11 @@ namespace Extreme.Statistics
             for (int i = 0; i < variables.Length; i++)
             {
                 if (variables[i] == null)
-                    throw new ArgumentException(FBB.O("notAllNotNull"));
+                    throw new ArgumentException(StringResources.GetString("notAllNotNull"));
                 if (i == 0)
                     n = variables[i].Length;
                 else if (n != variables[i].Length)
-                    throw new ArgumentException(FBB.O("notAllSameLength"));
+                    throw new ArgumentException(StringResources.GetString("notAllSameLength"));
             }
             DenseVector means = Vector.Create(variables.Length);
             for (int i = 0; i < variables.Length; i++)
@@ -3560,7 +3560,7 @@ namespace Extreme.Statistics
         /// <returns>The autocorrelation of the given variable.</returns>
         public static double Autocorrelation(double[] data, int lag)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             // A lag of 0 correlates the series with itself, so the result is exactly 1.
             if (lag == 0)
                 return 1;
@@ -3592,7 +3592,7 @@ namespace Extreme.Statistics
         /// <returns>The autocorrelation of the given variable.</returns>
         public static double Autocorrelation(Vector data, int lag)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             if (lag == 0)
                 return 1;
 
@@ -3619,7 +3619,7 @@ namespace Extreme.Statistics
         /// <returns>The autocorrelation of the given variable.</returns>
         public static double Autocorrelation(NumericalVariable data, int lag)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return data.GetAutocorrelation(lag);
         }
 
@@ -3630,7 +3630,7 @@ namespace Extreme.Statistics
         /// <returns>The autocorrelation of the given variable.</returns>
         public static double Autocorrelation(double[] data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return Autocorrelation(data, 1);
         }
 
@@ -3651,7 +3651,7 @@ namespace Extreme.Statistics
         /// <returns>The autocorrelation of the given variable.</returns>
         public static double Autocorrelation(NumericalVariable data)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             return data.GetAutocorrelation(1);
         }
 
@@ -3663,8 +3663,8 @@ namespace Extreme.Statistics
         /// <returns>The correlation.</returns>
         public static double Correlation(double[] data1, double[] data2)
         {
-            FY.O(data1, "data1");
-            FY.O(data2, "data2");
+            ArgumentCheck.NotNull(data1, "data1");
+            ArgumentCheck.NotNull(data2, "data2");
             if (data1.Length != data2.Length)
                 throw new DimensionMismatchException(DimensionType.Length, "data1",
                   DimensionType.Length, "data2");
@@ -3684,8 +3684,8 @@ namespace Extreme.Statistics
         /// <returns>The correlation.</returns>
         public static double Correlation(Vector data1, Vector data2)
         {
-            FY.O(data1, "data1");
-            FY.O(data2, "data2");
+            ArgumentCheck.NotNull(data1, "data1");
+            ArgumentCheck.NotNull(data2, "data2");
             if (data1.Length != data2.Length)
                 throw new DimensionMismatchException(DimensionType.Length, "data1",
                   DimensionType.Length, "data2");
@@ -3705,8 +3705,8 @@ namespace Extreme.Statistics
         /// <returns>The correlation.</returns>
         public static double Correlation(NumericalVariable variable1, NumericalVariable variable2)
         {
-            FY.O(variable1, "variable1");
-            FY.O(variable2, "variable2");
+            ArgumentCheck.NotNull(variable1, "variable1");
+            ArgumentCheck.NotNull(variable2, "variable2");
             if (variable1.Length != variable2.Length)
                 throw new DimensionMismatchException(DimensionType.Length, "variable1",
                   DimensionType.Length, "variable2");
@@ -3849,7 +3849,7 @@ namespace Extreme.Statistics
         /// <returns>An <m>n</m> x <m>n</m> correlation matrix.</returns>
         public static SymmetricMatrix CorrelationMatrix(Matrix matrix)
         {
-            FY.O(matrix, "matrix");
+            ArgumentCheck.NotNull(matrix, "matrix");
             SymmetricMatrix covarianceMatrix = Stats.CovarianceMatrix(matrix);
             Vector dl = Vector.Sqrt(covarianceMatrix.GetDiagonal());
             TriangularMatrix upperTriangle = TriangularMatrix.ExtractUpperTriangle(covarianceMatrix);
@@ -3871,7 +3871,7 @@ namespace Extreme.Statistics
         /// </remarks>
         public static SymmetricMatrix CorrelationMatrix(NumericalVariable[] variables)
         {
-            FY.O(variables, "variables");
+            ArgumentCheck.NotNull(variables, "variables");
             SymmetricMatrix covarianceMatrix = Stats.CovarianceMatrix(variables);
             Vector dl = Vector.Sqrt(covarianceMatrix.GetDiagonal());
             TriangularMatrix triangularMatrix = TriangularMatrix.ExtractUpperTriangle(covarianceMatrix);
@@ -3888,8 +3888,8 @@ namespace Extreme.Statistics
         /// <returns>The rank correlation.</returns>
         public static double RankCorrelation(double[] data1, double[] data2)
         {
-            FY.O(data1, "data1");
-            FY.O(data2, "data2");
+            ArgumentCheck.NotNull(data1, "data1");
+            ArgumentCheck.NotNull(data2, "data2");
 
             int n = data1.Length;
 
@@ -3923,8 +3923,8 @@ namespace Extreme.Statistics
         /// <returns>The rank correlation.</returns>
         public static double RankCorrelation(Vector data1, Vector data2)
         {
-            FY.O(data1, "data1");
-            FY.O(data2, "data2");
+            ArgumentCheck.NotNull(data1, "data1");
+            ArgumentCheck.NotNull(data2, "data2");
 
             int n = data1.Length;
 
@@ -3949,8 +3949,8 @@ namespace Extreme.Statistics
         /// <returns>The rank correlation.</returns>
         public static double RankCorrelation(NumericalVariable variable1, NumericalVariable variable2)
         {
-            FY.O(variable1, "variable1");
-            FY.O(variable2, "variable2");
+            ArgumentCheck.NotNull(variable1, "variable1");
+            ArgumentCheck.NotNull(variable2, "variable2");
 
             if (variable1.Length != variable2.Length)
                 throw new DimensionMismatchException(DimensionType.Length, "variable1",
@@ -3973,8 +3973,8 @@ namespace Extreme.Statistics
         /// <returns>The value of Kendall's tau for the given data.</returns>
         public static double KendallTau(double[] data1, double[] data2)
         {
-            FY.O(data1, "data1");
-            FY.O(data2, "data2");
+            ArgumentCheck.NotNull(data1, "data1");
+            ArgumentCheck.NotNull(data2, "data2");
 
             int n = data1.Length;
 
@@ -4082,8 +4082,8 @@ namespace Extreme.Statistics
         /// <returns>The value of Kendall's tau for the given data.</returns>
         public static double KendallTau(Vector data1, Vector data2)
         {
-            FY.O(data1, "data1");
-            FY.O(data2, "data2");
+            ArgumentCheck.NotNull(data1, "data1");
+            ArgumentCheck.NotNull(data2, "data2");
 
             int n = data1.Length;
 
@@ -4204,7 +4204,7 @@ namespace Extreme.Statistics
         /// in <paramref name="data"/>.</returns>
         public static double[] Ranks(double[] data, RankTiebreaker tiebreaker, double tolerance)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.Length == 0)
                 return new double[0];
@@ -4244,7 +4244,7 @@ namespace Extreme.Statistics
         /// in <paramref name="data"/>.</returns>
         public static double[] Ranks(DateTime[] data, RankTiebreaker tiebreaker, TimeSpan tolerance)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.Length == 0)
                 return new double[0];
@@ -4282,7 +4282,7 @@ namespace Extreme.Statistics
         /// in <paramref name="data"/>.</returns>
         public static DenseVector Ranks(Vector data, RankTiebreaker tiebreaker, double tolerance)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
 
             if (data.Length == 0)
                 return Vector.Create(new double[0]);
@@ -4308,7 +4308,7 @@ namespace Extreme.Statistics
         /// distribution function.</remarks>
         public static NumericalVariable BlomScores(IList<double> ranks)
         {
-            FY.O(ranks, "ranks");
+            ArgumentCheck.NotNull(ranks, "ranks");
             double[] result = new double[ranks.Count];
             // f·(r - 0.375) equals (4r - 3)/(4n + 1). Example: n = 4 and r = 1 give 0.625/4.25 ≈
             // 0.147 before the inverse normal CDF is applied.
@@ -4332,7 +4332,7 @@ namespace Extreme.Statistics
         /// distribution function.</remarks>
         public static NumericalVariable TukeyScores(IList<double> ranks)
         {
-            FY.O(ranks, "ranks");
+            ArgumentCheck.NotNull(ranks, "ranks");
             double[] result = new double[ranks.Count];
             double tukeyConst = 1.0 / 3.0;
             // f·(r - 1/3) equals (3r - 1)/(3n + 1), so ranks 1..n map strictly inside (0, 1).
@@ -4357,7 +4357,7 @@ namespace Extreme.Statistics
         /// distribution function.</remarks>
         public static NumericalVariable VanDerWaerdenScores(IList<double> ranks)
         {
-            FY.O(ranks, "ranks");
+            ArgumentCheck.NotNull(ranks, "ranks");
             double[] result = new double[ranks.Count];
             // r/(n + 1) keeps ranks 1..n strictly inside (0, 1), so the inverse normal CDF stays
             // finite.
@@ -4381,7 +4381,7 @@ namespace Extreme.Statistics
         /// distribution function.</remarks>
         public static NumericalVariable BlomScores(IList<int> ranks)
         {
-            FY.O(ranks, "ranks");
+            ArgumentCheck.NotNull(ranks, "ranks");
             double[] result = new double[ranks.Count];
             // f·(r - 0.375) equals (4r - 3)/(4n + 1).
             double f = 1.0 / (ranks.Count + 0.25);
@@ -4404,7 +4404,7 @@ namespace Extreme.Statistics
         /// distribution function.</remarks>
         public static NumericalVariable TukeyScores(IList<int> ranks)
         {
-            FY.O(ranks, "ranks");
+            ArgumentCheck.NotNull(ranks, "ranks");
             double[] result = new double[ranks.Count];
             double tukeyConst = 1.0 / 3.0;
             // f·(r - 1/3) equals (3r - 1)/(3n + 1).
@@ -4429,7 +4429,7 @@ namespace Extreme.Statistics
         /// distribution function.</remarks>
         public static NumericalVariable VanDerWaerdenScores(IList<int> ranks)
         {
-            FY.O(ranks, "ranks");
+            ArgumentCheck.NotNull(ranks, "ranks");
             double[] result = new double[ranks.Count];
             // r/(n + 1) keeps the argument inside (0, 1).
             double f = 1.0 / (ranks.Count + 1);
@@ -4458,7 +4458,7 @@ namespace Extreme.Statistics
         public static double[] ProcessMissingValues(double[] data, double missingValue,
             MissingValueAction action, double replacementValue)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             // The replace actions write into data itself and return the same array. Only Default
             // can allocate a new one.
             double[] result = data;
@@ -4585,7 +4585,7 @@ namespace Extreme.Statistics
         public static Vector ProcessMissingValues(Vector data, double missingValue,
             MissingValueAction action, double replacementValue)
         {
-            FY.O(data, "data");
+            ArgumentCheck.NotNull(data, "data");
             // The replace actions modify the passed vector in place.
             Vector result = data;
 

@@ -28,10 +28,10 @@ partial class TriangularMatrix {
 		// An upper triangle needs at least as many rows as columns, so the leading square is
 		// triangular.
 		if (RowCount < ColumnCount && triangleMode == MatrixTriangle.Upper)
-			throw new DimensionMismatchException(FBB.O("matrixNotSquareInstance"));
+			throw new DimensionMismatchException(StringResources.GetString("matrixNotSquareInstance"));
 
 		if (ColumnCount < RowCount && triangleMode == MatrixTriangle.Lower)
-			throw new DimensionMismatchException(FBB.O("matrixNotSquareInstance"));
+			throw new DimensionMismatchException(StringResources.GetString("matrixNotSquareInstance"));
 
 		// A zero diagonal entry is rejected before work starts, leaving the right-hand side
 		// untouched.
@@ -84,10 +84,10 @@ partial class TriangularMatrix {
 			throw new DimensionMismatchException(DimensionType.Row, nameof(rightHandSide), DimensionType.Column);
 
 		if (RowCount < ColumnCount && triangleMode == MatrixTriangle.Upper)
-			throw new DimensionMismatchException(FBB.O("matrixNotSquareInstance"));
+			throw new DimensionMismatchException(StringResources.GetString("matrixNotSquareInstance"));
 
 		if (ColumnCount < RowCount && triangleMode == MatrixTriangle.Lower)
-			throw new DimensionMismatchException(FBB.O("matrixNotSquareInstance"));
+			throw new DimensionMismatchException(StringResources.GetString("matrixNotSquareInstance"));
 
 		if (GetDiagonal().AbsoluteMin() == 0)
 			throw new MatrixSingularException();
@@ -141,7 +141,7 @@ partial class TriangularMatrix {
 
 		// Only square matrices are accepted for transposed solves with several right-hand sides.
 		if (RowCount != ColumnCount)
-			throw new DimensionMismatchException(FBB.O("matrixNotSquare"));
+			throw new DimensionMismatchException(StringResources.GetString("matrixNotSquare"));
 
 		if (GetDiagonal().AbsoluteMin() == 0)
 			throw new MatrixSingularException();
@@ -197,7 +197,7 @@ partial class TriangularMatrix {
 		// Only the rows-versus-columns case is rejected here, unlike the non-transposed vector
 		// solve.
 		if (RowCount < ColumnCount)
-			throw new DimensionMismatchException(FBB.O("matrixNotSquareInstance"));
+			throw new DimensionMismatchException(StringResources.GetString("matrixNotSquareInstance"));
 
 		if (GetDiagonal().AbsoluteMin() == 0)
 			throw new MatrixSingularException();

@@ -33,7 +33,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (BaseMatrix.RowCount != BaseMatrix.ColumnCount)
             {
                 throw new DimensionMismatchException(
-                    FBB.O("matrixNotSquare"));
+                    StringResources.GetString("matrixNotSquare"));
             }
 
             //

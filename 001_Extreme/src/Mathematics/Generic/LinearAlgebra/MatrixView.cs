@@ -40,7 +40,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         {
             // This check runs only after the chained constructor has read matrix.YF, so a null
             // base matrix fails there first.
-            FY.O(matrix, "matrix");
+            ArgumentCheck.NotNull(matrix, "matrix");
 
             // The field transpose is set by the chained constructor, which has already swapped the
             // dimensions; they are set again here from the base matrix.
@@ -617,7 +617,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         [SecurityPermission(SecurityAction.Demand, SerializationFormatter = true)]
         public override void GetObjectData(SerializationInfo info, StreamingContext context)
         {
-            FY.O(info, "info");
+            ArgumentCheck.NotNull(info, "info");
 
             base.GetObjectData(info, context);
 

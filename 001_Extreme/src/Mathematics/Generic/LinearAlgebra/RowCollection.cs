@@ -58,7 +58,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             }
             set {
                 if ((index < 0) || (index >= matrix.RowCount)) GY.O("index");
-                FY.O(value, "value");
+                ArgumentCheck.NotNull(value, "value");
                 // The row of the matrix is overwritten with the values of the given vector; the
                 // collection is never resized.
                 value.CopyTo(matrix.GetRow(index));

@@ -186,7 +186,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Matrix<Complex<A>> GetInverse(bool overwriteBaseMatrix)
         {
             if (BaseMatrix.RowCount != BaseMatrix.ColumnCount)
-                throw new DimensionMismatchException(FBB.O("matrixNotSquare"));
+                throw new DimensionMismatchException(StringResources.GetString("matrixNotSquare"));
 
             Decompose();
 
