@@ -238,7 +238,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
         protected LinearOperator(System.Runtime.Serialization.SerializationInfo info, System.Runtime.Serialization.StreamingContext context)
         {
-            var l = License.V();
+            var l = License.EnsureLicensed();
         }
 
         /// <summary>

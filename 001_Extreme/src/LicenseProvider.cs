@@ -495,7 +495,7 @@ namespace Extreme
 					}
 					if (savedKey != null)
 					{
-						ProductLicense license = new ProductLicense(savedKey);
+						DesignLicense license = new DesignLicense(savedKey);
 						if (savedKey.StartsWith("Fully licensed component library."))
 							return license;
 					}
@@ -504,12 +504,12 @@ namespace Extreme
 						bool allowed = License.AllowDesignTimeLicenseAtRuntime && HasStoredLicense();
 						if (allowed)
 						{
-							return new ProductLicense(GetSetting("LicensedUser"), GetSetting("LicensedCompany"), true);
+							return new DesignLicense(GetSetting("LicensedUser"), GetSetting("LicensedCompany"), true);
 						}
 					}
 				}
 				else
-					return new ProductLicense(string.Empty);
+					return new DesignLicense(string.Empty);
 			}
 			else
 			{
@@ -517,7 +517,7 @@ namespace Extreme
 				hasLicense = HasStoredLicense();
 				if (hasLicense)
 				{
-					ProductLicense license = new ProductLicense(GetSetting("LicensedUser"), GetSetting("LicensedCompany"), false);
+					DesignLicense license = new DesignLicense(GetSetting("LicensedUser"), GetSetting("LicensedCompany"), false);
 					context.SetSavedLicenseKey(type, license.LicenseKey);
 					return license;
 				}
@@ -531,7 +531,7 @@ namespace Extreme
 			{
 				if (Microsoft.SqlServer.Server.SqlContext.IsAvailable)
 				{
-					return new TrialLicense();
+					return new EvaluationLicense();
 				}
 				string key = null;
 				bool fromSavedKey = false;
@@ -554,8 +554,8 @@ namespace Extreme
 				{
 					context.SetSavedLicenseKey(type, "DesignOnly");
 					if (fromSavedKey)
-						return new TrialLicense(key);
-					return new TrialLicense();
+						return new EvaluationLicense(key);
+					return new EvaluationLicense();
 				}
 				if (status == 1)
 				{
@@ -583,12 +583,12 @@ namespace Extreme
 				bool isValid = status == 0;
 				if (isValid)
 				{
-					TrialLicense license = new TrialLicense(key);
+					EvaluationLicense license = new EvaluationLicense(key);
 					context.SetSavedLicenseKey(type, license.LicenseKey);
 					return license;
 				}
 			}
-			return new TrialLicense();
+			return null;
 		}
 
 		public override System.ComponentModel.License GetLicense(LicenseContext context, Type type, object instance,

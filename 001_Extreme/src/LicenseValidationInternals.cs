@@ -150,7 +150,7 @@ namespace Extreme
             // arguments.
             if (!isLicenseReady)
                 isLicenseReady =
-                    LicenseProvider.O(username, organization, serialNumber);
+                    LicenseProvider.CheckFullLicense(username, organization, serialNumber);
             return isLicenseReady;
         }
 
@@ -165,7 +165,7 @@ namespace Extreme
             // arguments.
             if (!isLicenseReady)
                 isLicenseReady =
-                    LicenseProvider.dst(trialKey) == 0;
+                    LicenseProvider.CheckTrialKey(trialKey) == 0;
             return isLicenseReady;
         }
 
@@ -227,7 +227,7 @@ namespace Extreme
                     return key.Substring(i1 + 6, i2 - i1 - 8);
                 }
                 else
-                    return LicenseProvider.O("LicensedUser");
+                    return LicenseProvider.GetSetting("LicensedUser");
             }
         }
 
@@ -250,7 +250,7 @@ namespace Extreme
                     return key.Substring(i1 + 9);
                 }
                 else
-                    return LicenseProvider.O("LicensedCompany");
+                    return LicenseProvider.GetSetting("LicensedCompany");
             }
         }
 

@@ -40,7 +40,7 @@ namespace Extreme.Statistics
     {
       // The license is verified before any state is created, so an unlicensed caller gets no
       // partially built model.
-      License.VerifyFeatureLicensed ();
+      License.EnsureLicensed();
 
       // Every constructor chains to this one, so parameters and the ANOVA table always exist
       // regardless of how the inputs were given.

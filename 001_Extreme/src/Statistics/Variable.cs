@@ -217,7 +217,7 @@ namespace Extreme.Statistics
 		{
 			// UnsetCollection runs before anything else so that canAddRemove starts out true. The
 			// Filter and SortOrder setters throw while it is false.
-			License.Verify();
+			License.EnsureLicensed();
 			UnsetCollection();
 			this.name = name;
 		}

@@ -305,7 +305,7 @@ namespace Extreme.Mathematics.Curves {
 			Func<double, double> function,
 			double lowerBound, double upperBound, int degree) {
 			// The license check runs before any argument validation.
-			License.Verify();
+			License.EnsureLicensed();
 			bool valid = !object.ReferenceEquals(function, null);
 			if (!valid) throw new ArgumentNullException("function");
 			valid = degree >= 0;
@@ -345,7 +345,7 @@ namespace Extreme.Mathematics.Curves {
 		
 		public static ChebyshevSeries LeastSquaresFit(double[] xValues, double[] yValues, double lowerBound,
 			double upperBound, int degree) {
-      License.Verify();
+      License.EnsureLicensed();
       bool valid = !object.ReferenceEquals(xValues, null);
       if (!valid) throw new ArgumentNullException("xValues");
       valid = !object.ReferenceEquals(yValues, null);
@@ -366,7 +366,7 @@ namespace Extreme.Mathematics.Curves {
 			double lo;
 			double hi;
 			 
-      License.Verify();
+      License.EnsureLicensed();
       bool valid = !object.ReferenceEquals(xValues, null);
       if (!valid) throw new ArgumentNullException("xValues");
       valid = !object.ReferenceEquals(yValues, null);

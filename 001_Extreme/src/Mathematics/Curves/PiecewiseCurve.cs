@@ -22,7 +22,7 @@ namespace Extreme.Mathematics.Curves
         protected PiecewiseCurve(double[] xValues, params double[] extra):
             base(Vector.GetLength((Array)xValues) + Vector.GetLength((Array)extra))
         {
-            License.Verify();
+            License.EnsureLicensed();
             if (xValues == null)
                 throw new ArgumentNullException("xValues");
 
@@ -50,7 +50,7 @@ namespace Extreme.Mathematics.Curves
         protected PiecewiseCurve(double[] xValues, double[] yValues, params double[] extra)
             : base(Vector.GetLength((Array)xValues) + Vector.GetLength((Array)yValues) + Vector.GetLength((Array)extra))
         {
-            License.Verify();
+            License.EnsureLicensed();
             if (xValues == null)
                 throw new ArgumentNullException("xValues");
             if (yValues == null)
@@ -74,7 +74,7 @@ namespace Extreme.Mathematics.Curves
         protected PiecewiseCurve(IList<Point> dataPoints, params double[] extra)
             : base(2 * Vector.GetLength<Point>(dataPoints) + Vector.GetLength((Array)extra))
         {
-            License.Verify();
+            License.EnsureLicensed();
             if (dataPoints == null)
                 throw new ArgumentNullException("dataPoints");
 
@@ -94,7 +94,7 @@ namespace Extreme.Mathematics.Curves
         protected PiecewiseCurve(IList<Point> dataPoints, IList<double> extra)
             : base(2 * Vector.GetLength<Point>(dataPoints) + Vector.GetLength<double>(extra))
         {
-            License.Verify();
+            License.EnsureLicensed();
             if (dataPoints == null)
                 throw new ArgumentNullException("dataPoints");
             if (extra == null)
@@ -115,7 +115,7 @@ namespace Extreme.Mathematics.Curves
         protected PiecewiseCurve(IList<double> xValues, IList<double> yValues, params double[] extra)
             : base(Vector.GetLength<double>(xValues) + Vector.GetLength<double>(yValues) + Vector.GetLength((Array)extra))
         {
-            License.Verify();
+            License.EnsureLicensed();
             if (xValues == null)
                 throw new ArgumentNullException("xValues");
             if (yValues == null)
@@ -139,7 +139,7 @@ namespace Extreme.Mathematics.Curves
         protected PiecewiseCurve(IList<double> xValues, IList<double> yValues, IList<double> extra)
             : base(Vector.GetLength<double>(xValues) + Vector.GetLength<double>(yValues) + Vector.GetLength<double>(extra))
         {
-            License.Verify();
+            License.EnsureLicensed();
             if (xValues == null)
                 throw new ArgumentNullException("xValues");
             if (yValues == null)

@@ -41,7 +41,7 @@ namespace Extreme.Mathematics.Optimization
         protected MultidimensionalOptimizer(bool usesGradient)
         {
             // Runs before any setup, so an unlicensed construction fails right away.
-            License.Warrant();
+            License.EnsureLicensed();
 
             this.usesGradient = usesGradient;
 

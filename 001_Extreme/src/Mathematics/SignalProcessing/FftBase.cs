@@ -73,9 +73,9 @@ namespace Extreme.Mathematics.SignalProcessing
         /// </param>
         protected FftBase(FftDomain domain, int length)
         {
-            // License.Verify runs before any field is set, so a failed check leaves no instance at
+            // License.EnsureLicensed runs before any field is set, so a failed check leaves no instance at
             // all.
-            License.Verify();
+            License.EnsureLicensed();
 
             // Fixed attributes.
             this.domain = domain;
@@ -106,7 +106,7 @@ namespace Extreme.Mathematics.SignalProcessing
         /// </remarks>
         protected FftBase(FftDomain domain, int rowCount, int columnCount)
         {
-            License.Verify();
+            License.EnsureLicensed();
 
             // Fixed attributes.
             this.domain = domain;

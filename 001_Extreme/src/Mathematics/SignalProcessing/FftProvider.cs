@@ -44,7 +44,7 @@ namespace Extreme.Mathematics.SignalProcessing
     {
       // The license is checked in the base constructor, so every derived provider is checked
       // before its own constructor runs.
-      License.VerifyLicense();
+      License.EnsureLicensed();
     }
 
     /// <summary>

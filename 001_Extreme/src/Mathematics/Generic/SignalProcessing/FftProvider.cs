@@ -31,7 +31,7 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
         {
             // The verification result is not used here. The call runs as a side effect each time
             // any provider is constructed.
-            bool isLicensed = License.Verify();
+            bool isLicensed = License.EnsureLicensed();
         }
 
         #endregion

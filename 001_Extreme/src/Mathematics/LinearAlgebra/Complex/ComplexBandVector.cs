@@ -84,7 +84,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
     ComplexBandVector(SerializationInfo info, StreamingContext context)
       : base(info, context)
     {
-      bool enabled = License.IsValid;
+      bool enabled = License.EnsureLicensed();
 
       startIndex = info.GetInt32("startIndex");
       endIndex = info.GetInt32("endIndex");
@@ -108,7 +108,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
       : base(length)
     {
       // The result is not used afterwards; only the property read remains.
-      bool enabled = License.IsValid;
+      bool enabled = License.EnsureLicensed();
 
       // Check arguments
       if (length < 0)
