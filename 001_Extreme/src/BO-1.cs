@@ -222,12 +222,12 @@ namespace Extreme {
             info = 0;
             upper = (triangle == MatrixTriangle.Upper);
             // Info codes follow the position of the bad argument: -1 triangle, -2 n, -4 leading
-            // dimension. The error is reported through KC and the matrix is left as it was.
+            // dimension. The error is reported through XERBLA and the matrix is left as it was.
             if (!upper && (triangle != MatrixTriangle.Lower)) info = -1;
             else if (n < 0) info = -2;
             else if (lda < Math.Max(1, n)) info = -4;
             if (info != 0) {
-                blas.KC("ZLAUU2", -info);
+                blas.XERBLA("ZLAUU2", -info);
                 return;
             }
             if (n == 0) return;
@@ -284,13 +284,13 @@ namespace Extreme {
             else if (n < 0) info = -2;
             else if (lda < Math.Max(1, n)) info = -4;
             if (info != 0) {
-                Mathematics.Generic.CoreImplementations<A>.Blas.KC("ZLAUUM", -(info));
+                Mathematics.Generic.CoreImplementations<A>.Blas.XERBLA("ZLAUUM", -(info));
                 return;
             }
             if (n == 0) return;
             // Block size comes from the tuning query. Values of 1 or below, or at least n, use the
             // unblocked routine on the whole matrix.
-            blockSize = BO<A>.Z(1, "ZLAUUM", Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(triangle).ToString(), n, -1, -1, -1);
+            blockSize = BO<A>.Z(1, "ZLAUUM", Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(triangle).ToString(), n, -1, -1, -1);
             if (blockSize <= 1 || blockSize >= n) {
                 BO<A>.TriangularProductUnblocked(triangle, n, a, out info);
             } else if (upper) {

@@ -178,7 +178,7 @@ namespace Extreme
                     // base-2 log.
                     shiftCount = Math.Max(10,
                         size /
-                        ManagedLapack.KC(Math.Log(size) /
+                        ManagedLapack.ToLapackChar(Math.Log(size) /
                                          0.6931471805599453));
                 }
 
@@ -363,7 +363,7 @@ namespace Extreme
                 if (code >= 97 &&
                     code <= 122)
                 {
-                    subName = ManagedLapack.KC(subName, 0,
+                    subName = ManagedLapack.ReplaceCharacter(subName, 0,
                         (char)(code - 32));
                     for (index = 2; index <= 6; index++)
                     {
@@ -371,7 +371,7 @@ namespace Extreme
                         if (code >= 97 &&
                             code <= 122)
                         {
-                            subName = ManagedLapack.KC(subName, index - 1,
+                            subName = ManagedLapack.ReplaceCharacter(subName, index - 1,
                                 (char)(code - 32));
                         }
                     }
@@ -383,7 +383,7 @@ namespace Extreme
                     (code >= 145 && code <= 153) ||
                     (code >= 162 && code <= 169))
                 {
-                    subName = ManagedLapack.KC(subName, 0,
+                    subName = ManagedLapack.ReplaceCharacter(subName, 0,
                         (char)(code + 64));
                     for (index = 2; index <= 6; index++)
                     {
@@ -392,7 +392,7 @@ namespace Extreme
                             (code >= 145 && code <= 153) ||
                             (code >= 162 && code <= 169))
                         {
-                            subName = ManagedLapack.KC(subName, index - 1,
+                            subName = ManagedLapack.ReplaceCharacter(subName, index - 1,
                                 (char)(code + 64));
                         }
                     }
@@ -403,7 +403,7 @@ namespace Extreme
                 if (code >= 225 &&
                     code <= 250)
                 {
-                    subName = ManagedLapack.KC(subName, 0,
+                    subName = ManagedLapack.ReplaceCharacter(subName, 0,
                         (char)(code - 32));
                     for (index = 2; index <= 6; index++)
                     {
@@ -411,7 +411,7 @@ namespace Extreme
                         if (code >= 225 &&
                             code <= 250)
                         {
-                            subName = ManagedLapack.KC(subName, index - 1,
+                            subName = ManagedLapack.ReplaceCharacter(subName, index - 1,
                                 (char)(code - 32));
                         }
                     }

@@ -83,7 +83,7 @@ namespace Extreme
                     // strongly that the general formulas would lose f; the singular values are
                     // then taken directly as |g| and |f|·|h|/|g|, with the order of division
                     // chosen by |h| to avoid overflow or underflow.
-                    if (Operations<A>.LessThan(Operations<A>.Divide(x, z), BO<A>.dof('E')))
+                    if (Operations<A>.LessThan(Operations<A>.Divide(x, z), BO<A>.DLAMCH('E')))
                     {
                         p = false;
                         f = z;
@@ -145,11 +145,11 @@ namespace Extreme
                     {
                         if (Operations<A>.EqualTo(by, Operations<A>.Zero))
                         {
-                            @do = Operations<A>.Multiply(ManagedLapack.KC<A>(Operations<A>.FromInt32(2), y), ManagedLapack.KC<A>(Operations<A>.One, ab));
+                            @do = Operations<A>.Multiply(ManagedLapack.CopySign<A>(Operations<A>.FromInt32(2), y), ManagedLapack.CopySign<A>(Operations<A>.One, ab));
                         }
                         else
                         {
-                            @do = Operations<A>.Add(Operations<A>.Divide(ab, ManagedLapack.KC<A>(w, y)), Operations<A>.Divide(ca, @do));
+                            @do = Operations<A>.Add(Operations<A>.Divide(ab, ManagedLapack.CopySign<A>(w, y)), Operations<A>.Divide(ca, @do));
                         }
                     }
                     else
@@ -184,23 +184,23 @@ namespace Extreme
             //          Correct signs of F and G.
             if (r == 1)
             {
-                dy = Operations<A>.Multiply(Operations<A>.Multiply(ManagedLapack.KC<A>(Operations<A>.One, k), ManagedLapack.KC<A>(Operations<A>.One, n)), ManagedLapack.KC<A>(Operations<A>.One, a));
+                dy = Operations<A>.Multiply(Operations<A>.Multiply(ManagedLapack.CopySign<A>(Operations<A>.One, k), ManagedLapack.CopySign<A>(Operations<A>.One, n)), ManagedLapack.CopySign<A>(Operations<A>.One, a));
             }
             //          Correct signs of F and G.
             if (r == 2)
             {
 
-                dy = Operations<A>.Multiply(Operations<A>.Multiply(ManagedLapack.KC<A>(Operations<A>.One, i), ManagedLapack.KC<A>(Operations<A>.One, n)), ManagedLapack.KC<A>(Operations<A>.One, b));
+                dy = Operations<A>.Multiply(Operations<A>.Multiply(ManagedLapack.CopySign<A>(Operations<A>.One, i), ManagedLapack.CopySign<A>(Operations<A>.One, n)), ManagedLapack.CopySign<A>(Operations<A>.One, b));
             }
             //          Correct signs of F and G.
             if (r == 3)
             {
-                dy = Operations<A>.Multiply(Operations<A>.Multiply(ManagedLapack.KC<A>(Operations<A>.One, i), ManagedLapack.KC<A>(Operations<A>.One, m)), ManagedLapack.KC<A>(Operations<A>.One, c));
+                dy = Operations<A>.Multiply(Operations<A>.Multiply(ManagedLapack.CopySign<A>(Operations<A>.One, i), ManagedLapack.CopySign<A>(Operations<A>.One, m)), ManagedLapack.CopySign<A>(Operations<A>.One, c));
             }
-            f = ManagedLapack.KC<A>(f, dy);
+            f = ManagedLapack.CopySign<A>(f, dy);
             // The smaller value's sign follows from det = f·h: its sign is the product of the
             // larger value's sign with the signs of f and h.
-            e = ManagedLapack.KC<A>(e, Operations<A>.Multiply(Operations<A>.Multiply(dy, ManagedLapack.KC<A>(Operations<A>.One, a)), ManagedLapack.KC<A>(Operations<A>.One, c)));
+            e = ManagedLapack.CopySign<A>(e, Operations<A>.Multiply(Operations<A>.Multiply(dy, ManagedLapack.CopySign<A>(Operations<A>.One, a)), ManagedLapack.CopySign<A>(Operations<A>.One, c)));
 
         }
         /// <summary>
@@ -279,7 +279,7 @@ namespace Extreme
             if (l)
             {
                 // The error position is passed as a positive number, so the sign of s is reversed.
-                CoreImplementations<A>.Blas.KC("DLASDQ", -s);
+                CoreImplementations<A>.Blas.XERBLA("DLASDQ", -s);
                 return;
             }
             // An empty matrix needs no work and returns with s = 0.
@@ -541,7 +541,7 @@ namespace Extreme
             }
             if (p != 0)
             {
-                CoreImplementations<A>.Blas.KC("DLASD0", -p);
+                CoreImplementations<A>.Blas.XERBLA("DLASD0", -p);
                 return;
             }
             //If the input matrix is too small, call DLASDQ to find the SVD.

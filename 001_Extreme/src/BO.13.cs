@@ -51,7 +51,7 @@ namespace Extreme
             else if (ldgnum < last + 1) info = -24;
             if (info != 0)
             {
-                CoreImplementations<A>.Blas.KC("DLASD7", -info);
+                CoreImplementations<A>.Blas.XERBLA("DLASD7", -info);
                 return;
             }
             nlp1Index = nl;
@@ -96,7 +96,7 @@ namespace Extreme
                 vf[i] = vfw[j];
                 vl[i] = vlw[j];
             }
-            eps = dof('E');
+            eps = DLAMCH('E');
             tol = Operations<A>.Max(Operations<A>.Abs(alpha), Operations<A>.Abs(beta));
             // Deflation tolerance: 64 * eps * max(|alpha|, |beta|, largest d). With alpha=1,
             // beta=0.5 and d[last]=2 it is 128*eps.
@@ -281,7 +281,7 @@ namespace Extreme
             else if (lddifr < k) info = -9;
             if (info != 0)
             {
-                CoreImplementations<A>.Blas.KC("DLASD8", -info);
+                CoreImplementations<A>.Blas.XERBLA("DLASD8", -info);
                 return;
             }
             if (k == 1)
@@ -325,7 +325,7 @@ namespace Extreme
                 O(k, j + 1, dsigma, z, work.From(iwk1), rho, out d.Values[d.GetIndex(j)], work.From(iwk2), out info);
                 if (info != 0)
                 {
-                    CoreImplementations<A>.Blas.KC("DLASD4", -info);
+                    CoreImplementations<A>.Blas.XERBLA("DLASD4", -info);
                     return;
                 }
                 work[iwk3i + j] = Operations<A>.Multiply.Invoke(Operations<A>.Multiply.Invoke(work[iwk3i + j],
@@ -354,7 +354,7 @@ namespace Extreme
                 // Recompute z from the accumulated product, keeping the sign of the original z.
                 // This makes z consistent with the computed roots, so the vectors built below are
                 // numerically orthogonal.
-                z[i] = ManagedLapack.KC(Operations<A>.Sqrt(Operations<A>.Abs(work[iwk3i + i])), z[i]);
+                z[i] = ManagedLapack.CopySign(Operations<A>.Sqrt(Operations<A>.Abs(work[iwk3i + i])), z[i]);
             }
             // For each root, build the normalised secular vector. Its denominators are rewritten
             // through difl/difr so that no nearly equal numbers are subtracted.
@@ -433,7 +433,7 @@ namespace Extreme
             else if (ldgnum < n) info = -16;
             if (info != 0)
             {
-                CoreImplementations<A>.Blas.KC("DLASD6", -info);
+                CoreImplementations<A>.Blas.XERBLA("DLASD6", -info);
                 return;
             }
             // Real workspace layout: sigma (n), then w, vfw and vlw (m each). Integer layout: idx,
@@ -468,7 +468,7 @@ namespace Extreme
                 work.From(iw), out info);
             if (info != 0)
             {
-                CoreImplementations<A>.Blas.KC("DLASD8", -info);
+                CoreImplementations<A>.Blas.XERBLA("DLASD8", -info);
                 return;
             }
             if (icompq == 1)

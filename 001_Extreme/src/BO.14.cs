@@ -45,7 +45,7 @@ namespace Extreme {
                 info =  -3;
             }
             if (!(info == 0)) {
-                Extreme.Mathematics.Generic.CoreImplementations<A>.Blas.KC("DLAED2", -info);
+                Extreme.Mathematics.Generic.CoreImplementations<A>.Blas.XERBLA("DLAED2", -info);
                 return;
             }
             if (n == 0) {
@@ -80,7 +80,7 @@ namespace Extreme {
             }
             zMax = Extreme.Mathematics.Generic.CoreImplementations<A>.Blas.AbsoluteMaxIndex(n, z);
             dMax = Extreme.Mathematics.Generic.CoreImplementations<A>.Blas.AbsoluteMaxIndex(n, d);
-            eps = BO<A>.dof('E');
+            eps = BO<A>.DLAMCH('E');
             // The tolerance is 8*eps times the largest magnitude in d or z; values of rho*|z| at
             // or below it count as zero.
             tol = Operations<A>.Multiply.Invoke(Operations<A>.Multiply.Invoke(Operations<A>.FromInt32.Invoke(8), eps), Operations<A>.Max(Operations<A>.Abs(d[dMax]), Operations<A>.Abs(z[zMax])));

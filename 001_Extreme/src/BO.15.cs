@@ -18,7 +18,7 @@ namespace Extreme
                 info = -1;
             if (info != 0)
             {
-                Mathematics.Generic.CoreImplementations<A>.Blas.KC("DLAEDA", -info);
+                Mathematics.Generic.CoreImplementations<A>.Blas.XERBLA("DLAEDA", -info);
                 return;
             }
 
@@ -132,7 +132,7 @@ namespace Extreme
 
             if (info != 0)
             {
-                Mathematics.Generic.CoreImplementations<A>.Blas.KC("DLAED7", -info);
+                Mathematics.Generic.CoreImplementations<A>.Blas.XERBLA("DLAED7", -info);
                 return;
             }
 

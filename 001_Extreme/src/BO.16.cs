@@ -25,7 +25,7 @@ namespace Extreme
             else if (!(_a7 >= Math.Max(1, _a2))) _a10 = -9;
             if (_a10 != 0)
             {
-                CoreImplementations<A>.Blas.KC("DLAED0", -_a10);
+                CoreImplementations<A>.Blas.XERBLA("DLAED0", -_a10);
                 return;
             }
             // With n=0 there is nothing to compute, and no workspace is touched.

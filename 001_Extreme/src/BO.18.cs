@@ -281,7 +281,7 @@ namespace Extreme
         info = -10;
       if (info != 0)
       {
-        Mathematics.Generic.CoreImplementations<A>.Blas.KC("DGBTRS", -info);
+        Mathematics.Generic.CoreImplementations<A>.Blas.XERBLA("DGBTRS", -info);
       }
       else
       {
@@ -381,7 +381,7 @@ namespace Extreme
         info = -20;
       if (info != 0)
       {
-        Mathematics.Generic.CoreImplementations<A>.Blas.KC("DGGSVP", -info);
+        Mathematics.Generic.CoreImplementations<A>.Blas.XERBLA("DGGSVP", -info);
       }
       else
       {
@@ -525,14 +525,14 @@ namespace Extreme
         info = -20;
       if (info != 0)
       {
-        Mathematics.Generic.CoreImplementations<A>.Blas.KC("DGGSVD", -info);
+        Mathematics.Generic.CoreImplementations<A>.Blas.XERBLA("DGGSVD", -info);
       }
       else
       {
         anorm = BO<A>.O(MatrixNorm.OneNorm, m, n, a, work);
         bnorm = BO<A>.O(MatrixNorm.OneNorm, p, n, b, work);
-        ulp = BO<A>.dof('P');
-        unfl = BO<A>.dof('S');
+        ulp = BO<A>.DLAMCH('P');
+        unfl = BO<A>.DLAMCH('S');
         // Rank tolerance max(m,n)·max(‖A‖₁, 'S')·'P'. For example, m=3, n=4 and ‖A‖₁=2 give
         // 4·2·ulp = 8·ulp. The floor at 'S' keeps the tolerance positive for a zero matrix.
         tola = Mathematics.Operations<A>.Multiply.Invoke(Mathematics.Operations<A>.Multiply.Invoke(Mathematics.Operations<A>.FromInt32.Invoke(Math.Max(m, n)), Mathematics.Operations<A>.Max(anorm, unfl)), ulp);

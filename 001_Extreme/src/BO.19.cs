@@ -254,7 +254,7 @@ namespace Extreme
             {
                 // The error is reported with a positive argument index, and the routine then
                 // returns with C left unchanged.
-                CoreImplementations<T>.Blas.KC("DORM2R", -INFO);
+                CoreImplementations<T>.Blas.XERBLA("DORM2R", -INFO);
                 return;
             }
 
@@ -487,15 +487,15 @@ namespace Extreme
             {
                 // Determine the block size.
                 NB = Math.Min(64, Z(1, "DORMQR",
-                          ManagedLapack.KC(SIDE).ToString() +
-                          ManagedLapack.KC(TRANS).ToString(), M, N, K, -1));
+                          ManagedLapack.ToLapackChar(SIDE).ToString() +
+                          ManagedLapack.ToLapackChar(TRANS).ToString(), M, N, K, -1));
                 LWKOPT = Math.Max(1, NW) * NB;
                 WORK[0] = Operations<T>.FromInt32(LWKOPT);
             }
 
             if (INFO != 0)
             {
-                CoreImplementations<T>.Blas.KC("DORMQR", -INFO);
+                CoreImplementations<T>.Blas.XERBLA("DORMQR", -INFO);
                 return;
             }
             else if (LQUERY)
@@ -527,8 +527,8 @@ namespace Extreme
                         // gives NB = 2.
                         NB = LWORK / LDWORK;
                         NBMIN = Math.Max(2, Z(2, "DORMQR",
-                                        ManagedLapack.KC(SIDE).ToString() +
-                                        ManagedLapack.KC(TRANS).ToString(), M, N, K, -1));
+                                        ManagedLapack.ToLapackChar(SIDE).ToString() +
+                                        ManagedLapack.ToLapackChar(TRANS).ToString(), M, N, K, -1));
                     }
                 }
                 else
@@ -731,11 +731,11 @@ namespace Extreme
                 {
                     // The block size is chosen as for the QR variant, on the NH-order submatrix
                     // that Q actually acts on.
-                    NB = Z(1, "DORMQR", ManagedLapack.KC(SIDE).ToString() + ManagedLapack.KC(TRANS).ToString(), NH, N, NH, -1);
+                    NB = Z(1, "DORMQR", ManagedLapack.ToLapackChar(SIDE).ToString() + ManagedLapack.ToLapackChar(TRANS).ToString(), NH, N, NH, -1);
                 }
                 else
                 {
-                    NB = Z(1, "DORMQR", ManagedLapack.KC(SIDE).ToString() + ManagedLapack.KC(TRANS).ToString(), M, NH, NH, -1);
+                    NB = Z(1, "DORMQR", ManagedLapack.ToLapackChar(SIDE).ToString() + ManagedLapack.ToLapackChar(TRANS).ToString(), M, NH, NH, -1);
                 }
                 LWKOPT = Math.Max(1, NW) * NB;
                 WORK[0] = Operations<T>.FromInt32(LWKOPT);
@@ -743,7 +743,7 @@ namespace Extreme
 
             if (INFO != 0)
             {
-                CoreImplementations<T>.Blas.KC("DORMHR", -INFO);
+                CoreImplementations<T>.Blas.XERBLA("DORMHR", -INFO);
                 return;
             }
             else if (LQUERY)
@@ -811,7 +811,7 @@ namespace Extreme
 
             if (INFO != 0)
             {
-                CoreImplementations<T>.Blas.KC("DORG2R", -INFO);
+                CoreImplementations<T>.Blas.XERBLA("DORG2R", -INFO);
                 return;
             }
 
@@ -898,7 +898,7 @@ namespace Extreme
 
             if (INFO != 0)
             {
-                CoreImplementations<T>.Blas.KC("DORGQR", -INFO);
+                CoreImplementations<T>.Blas.XERBLA("DORGQR", -INFO);
                 return;
             }
             else if (LQUERY)
@@ -1037,7 +1037,7 @@ namespace Extreme
 
             if (INFO != 0)
             {
-                CoreImplementations<T>.Blas.KC("DORGHR", -INFO);
+                CoreImplementations<T>.Blas.XERBLA("DORGHR", -INFO);
                 return;
             }
             else if (LQUERY)
@@ -1120,7 +1120,7 @@ namespace Extreme
 
             if (INFO != 0)
             {
-                CoreImplementations<T>.Blas.KC("DORGL2", -INFO);
+                CoreImplementations<T>.Blas.XERBLA("DORGL2", -INFO);
                 return;
             }
 
@@ -1210,7 +1210,7 @@ namespace Extreme
 
             if (INFO != 0)
             {
-                CoreImplementations<T>.Blas.KC("DORGLQ", -INFO);
+                CoreImplementations<T>.Blas.XERBLA("DORGLQ", -INFO);
                 return;
             }
             else if (LQUERY)

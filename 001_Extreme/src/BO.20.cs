@@ -48,13 +48,13 @@ namespace Extreme
             {
                 // The blocking query returns the panel width; the optimal workspace is one panel
                 // of order rows, e.g. order 1000 and panel 64 give 64000 elements.
-                panelSize = BO<A>.Z(1, "DSYTRF", ManagedLapack.KC(triangle).ToString(), order, -1, -1, -1);
+                panelSize = BO<A>.Z(1, "DSYTRF", ManagedLapack.ToLapackChar(triangle).ToString(), order, -1, -1, -1);
                 optimalWork = order * panelSize;
                 work[0] = Operations<A>.FromInt32(optimalWork);
             }
             if (!(info == 0))
             {
-                CoreImplementations<A>.Blas.KC("DSYTRF", -info);
+                CoreImplementations<A>.Blas.XERBLA("DSYTRF", -info);
                 return;
             }
             // A workspace query (workLength of -1) stops after reporting the optimal size in
@@ -73,7 +73,7 @@ namespace Extreme
                     panelSize = Math.Max(workLength / ldWork, 1);
                     // The second query gives the smallest panel worth blocking; it is never taken
                     // below 2, so a 2 by 2 pivot always fits in a panel.
-                    minPanelSize = Math.Max(2, BO<A>.Z(2, "DSYTRF", ManagedLapack.KC(triangle).ToString(), order, -1, -1, -1
+                    minPanelSize = Math.Max(2, BO<A>.Z(2, "DSYTRF", ManagedLapack.ToLapackChar(triangle).ToString(), order, -1, -1, -1
                     ));
                 }
             }
@@ -181,7 +181,7 @@ namespace Extreme
                 info = -8;
             if (!(info == 0))
             {
-                CoreImplementations<A>.Blas.KC("DSYTRS", -info);
+                CoreImplementations<A>.Blas.XERBLA("DSYTRS", -info);
                 return;
             }
             // An empty matrix or no right-hand sides leaves rhs unchanged.
@@ -394,7 +394,7 @@ namespace Extreme
                 info = -4;
             if (!(info == 0))
             {
-                CoreImplementations<A>.Blas.KC("DSYTRI", -info);
+                CoreImplementations<A>.Blas.XERBLA("DSYTRI", -info);
                 return;
             }
             // Before inverting, any 1 by 1 block with an exact zero on the diagonal ends the

@@ -114,11 +114,11 @@ namespace Extreme
                 else
                 {
                     info = 0;
-                    if (wantT) ch = ManagedLapack.KC(ch, 0, 'S');
-                    else ch = ManagedLapack.KC(ch, 0, 'E');
+                    if (wantT) ch = ManagedLapack.ReplaceCharacter(ch, 0, 'S');
+                    else ch = ManagedLapack.ReplaceCharacter(ch, 0, 'E');
 
-                    if (wantZ) ch = ManagedLapack.KC(ch, 1, 'V');
-                    else ch = ManagedLapack.KC(ch, 1, 'N');
+                    if (wantZ) ch = ManagedLapack.ReplaceCharacter(ch, 1, 'V');
+                    else ch = ManagedLapack.ReplaceCharacter(ch, 1, 'N');
 
                     // Recommended deflation window size.
                     nwr = Z(13, "ZLAQR0", ch, n, ilo, ihi, lWork);
@@ -456,7 +456,7 @@ namespace Extreme
             }
             if (info != 0)
             {
-                Mathematics.Generic.CoreImplementations<T>.Blas.KC("ZLASCL", -info);
+                Mathematics.Generic.CoreImplementations<T>.Blas.XERBLA("ZLASCL", -info);
                 return;
             }
 
@@ -464,7 +464,7 @@ namespace Extreme
             if (n == 0 || m == 0) return;
 
             // Get machine parameters.
-            smlNum = dof('S');
+            smlNum = DLAMCH('S');
             bigNum = Operations<T>.Divide.Invoke(Operations<T>.One, smlNum);
 
             cFromC = cFrom;

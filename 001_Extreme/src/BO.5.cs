@@ -44,7 +44,7 @@ namespace Extreme
 
             if (info != 0)
             {
-                CoreImplementations<T>.Blas.KC("ZHETRI", -info);
+                CoreImplementations<T>.Blas.XERBLA("ZHETRI", -info);
                 return;
             }
             // Argument errors are reported before this point, so n equal to zero returns with info
@@ -333,7 +333,7 @@ namespace Extreme
 
             if (info != 0)
             {
-                CoreImplementations<T>.Blas.KC("ZHECON", -info);
+                CoreImplementations<T>.Blas.XERBLA("ZHECON", -info);
                 return;
             }
             // Quick return if possible
@@ -437,7 +437,7 @@ namespace Extreme
                 info = -4;
             if (info != 0)
             {
-                CoreImplementations<T>.Blas.KC("ZHETD2", -info);
+                CoreImplementations<T>.Blas.XERBLA("ZHETD2", -info);
                 return;
             }
             // Quick return if possible

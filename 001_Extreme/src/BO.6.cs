@@ -28,7 +28,7 @@ namespace Extreme
 			{
 				// Errors go to the shared handler with the positive argument position, and nothing
 				// is solved.
-				CoreImplementations<A>.Blas.KC("ZPOTRS", -info);
+				CoreImplementations<A>.Blas.XERBLA("ZPOTRS", -info);
 				return;
 			}
 			// An empty system or no right-hand sides leaves rhs untouched.
@@ -68,7 +68,7 @@ namespace Extreme
 			else if (ldz < 1 || (icompz > 0 && ldz < Math.Max(1, order))) info = -6;
 			if (info != 0)
 			{
-				CoreImplementations<A>.Blas.KC("ZSTEQR", -info);
+				CoreImplementations<A>.Blas.XERBLA("ZSTEQR", -info);
 				return;
 			}
 			// A 1x1 matrix is already diagonal; only the 'I' case needs z set.
@@ -80,9 +80,9 @@ namespace Extreme
 			}
 
 			A p, g, r, rt1, rt2, cs, sn;
-			A eps = dof('E');
+			A eps = DLAMCH('E');
 			A eps2 = Operations<A>.Pow(eps, 2);
-			A safmin = dof('S');
+			A safmin = DLAMCH('S');
 			A safmax = Operations<A>.Divide.Invoke(Operations<A>.One, safmin);
 			// The scaling thresholds keep squares of entries inside the representable range during
 			// the iteration.
@@ -202,7 +202,7 @@ namespace Extreme
 						// shift is taken with the sign of g, which avoids cancellation.
 						g = Operations<A>.Divide.Invoke(Operations<A>.Subtract.Invoke(diag[l + 1], p), Operations<A>.Multiply.Invoke(Operations<A>.FromInt32.Invoke(2), offDiag[l]));
 						r = doa(g, Operations<A>.One);
-						g = Operations<A>.Add.Invoke(Operations<A>.Subtract.Invoke(diag[m], p), Operations<A>.Divide.Invoke(offDiag[l], Operations<A>.Add.Invoke(g, Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC<A>(r, g))));
+						g = Operations<A>.Add.Invoke(Operations<A>.Subtract.Invoke(diag[m], p), Operations<A>.Divide.Invoke(offDiag[l], Operations<A>.Add.Invoke(g, Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.CopySign<A>(r, g))));
 						sn = Operations<A>.One;
 						cs = Operations<A>.One;
 						p = Operations<A>.Zero;
@@ -277,7 +277,7 @@ namespace Extreme
 						iterations++;
 						g = Operations<A>.Divide.Invoke(Operations<A>.Subtract.Invoke(diag[l - 1], p), Operations<A>.Multiply.Invoke(Operations<A>.FromInt32.Invoke(2), offDiag[l - 1]));
 						r = doa(g, Operations<A>.One);
-						g = Operations<A>.Add.Invoke(Operations<A>.Subtract.Invoke(diag[m], p), Operations<A>.Divide.Invoke(offDiag[l - 1], Operations<A>.Add.Invoke(g, Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC<A>(r, g))));
+						g = Operations<A>.Add.Invoke(Operations<A>.Subtract.Invoke(diag[m], p), Operations<A>.Divide.Invoke(offDiag[l - 1], Operations<A>.Add.Invoke(g, Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.CopySign<A>(r, g))));
 						sn = Operations<A>.One;
 						cs = Operations<A>.One;
 						p = Operations<A>.Zero;

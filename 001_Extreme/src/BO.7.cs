@@ -76,7 +76,7 @@ namespace Extreme
             } 
             if (info != 0) 
             { 
-                CoreImplementations<A>.Blas.KC("ZSTEDC", -info); 
+                CoreImplementations<A>.Blas.XERBLA("ZSTEDC", -info); 
                 return; 
             } 
             if (workspaceQuery) return; 
@@ -119,7 +119,7 @@ namespace Extreme
                 // vectors are left as given.
                 if (!Operations<A>.EqualTo(norm, Operations<A>.Zero)) 
                 { 
-                    eps = BO<A>.dof('E'); 
+                    eps = BO<A>.DLAMCH('E'); 
                     bool failed = false; 
                     start = 0; 
                     while (true) 
@@ -246,7 +246,7 @@ namespace Extreme
             else if (leadingDimension < Math.Max(1, order)) info = -5; 
             if (info != 0) 
             { 
-                blas.KC("ZTRTI2", -info); 
+                blas.XERBLA("ZTRTI2", -info); 
                 return; 
             } 
             if (upper)  
@@ -307,7 +307,7 @@ namespace Extreme
             else if (leadingDimension < Math.Max(1, order)) info = -5; 
             if (info != 0) 
             { 
-                blas.KC("ZTRTRI", -info); 
+                blas.XERBLA("ZTRTRI", -info); 
                 return; 
             } 
             if (order == 0) return; 
@@ -322,7 +322,7 @@ namespace Extreme
                 } 
                 info = 0; 
             } 
-            blockSize = BO<A>.Z(1, "ZTRTRI", Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(triangle).ToString() + Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(diagonal).ToString(),  
+            blockSize = BO<A>.Z(1, "ZTRTRI", Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(triangle).ToString() + Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(diagonal).ToString(),  
                 order, -1, -1, -1); 
             if (blockSize <= 1 || blockSize >= order) 
             { 
@@ -387,7 +387,7 @@ namespace Extreme
             else if (to < 1 || to > order) info = -8; 
             if (info != 0) 
             { 
-                CoreImplementations<A>.Blas.KC("ZTREXC", -info); 
+                CoreImplementations<A>.Blas.XERBLA("ZTREXC", -info); 
                 return; 
             } 
             // An order of 1 or equal positions leaves nothing to move.

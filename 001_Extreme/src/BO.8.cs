@@ -55,13 +55,13 @@ namespace Extreme
             {
                 if (upper)
                 {
-                    if (left) nb = Z(1, "ZUNMQL", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(trans).ToString(), rowCount - 1, columnCount, rowCount - 1, -1);
-                    else nb = Z(1, "ZUNMQL", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(trans).ToString(), rowCount, columnCount - 1, columnCount - 1, -1);
+                    if (left) nb = Z(1, "ZUNMQL", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(trans).ToString(), rowCount - 1, columnCount, rowCount - 1, -1);
+                    else nb = Z(1, "ZUNMQL", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(trans).ToString(), rowCount, columnCount - 1, columnCount - 1, -1);
                 }
                 else
                 {
-                    if (left) nb = Z(1, "ZUNMQR", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(trans).ToString(), rowCount - 1, columnCount, rowCount - 1, -1);
-                    else nb = Z(1, "ZUNMQR", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(trans).ToString(), rowCount, columnCount - 1, columnCount - 1, -1);
+                    if (left) nb = Z(1, "ZUNMQR", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(trans).ToString(), rowCount - 1, columnCount, rowCount - 1, -1);
+                    else nb = Z(1, "ZUNMQR", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(trans).ToString(), rowCount, columnCount - 1, columnCount - 1, -1);
                 }
                 // The optimal workspace is one block of nb vectors per row or column of the side
                 // not being transformed. For example, nw = 100 and nb = 32 give 3200.
@@ -71,7 +71,7 @@ namespace Extreme
             // Argument errors are reported through the error handler with the position of the bad
             // argument, which is the negated info.
             if (info != 0)
-                CoreImplementations<A>.Blas.KC("ZUNMTR", -info);
+                CoreImplementations<A>.Blas.XERBLA("ZUNMTR", -info);
             else if (lquery) return;
             else if (rowCount == 0 || columnCount == 0 || nq == 1)
             {
@@ -148,7 +148,7 @@ namespace Extreme
             else if (!(lwork >= Math.Max(1, order) || lquery))
                 info = -(12);
             if (info != 0)
-                CoreImplementations<A>.Blas.KC("ZHSEQR", -info);
+                CoreImplementations<A>.Blas.XERBLA("ZHSEQR", -info);
             else if (order == 0)
             {
                 return;
@@ -259,7 +259,7 @@ namespace Extreme
                 bool signsChanged = false;
                 for (index = 0; index < n; index++)
                 {
-                    if (Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(Operations<A>.One, x[index])) != isgn[index])
+                    if (Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.CopySign(Operations<A>.One, x[index])) != isgn[index])
                     {
                         signsChanged = true;
                         break;
@@ -271,8 +271,8 @@ namespace Extreme
                 {
                     for (index = 0; index < n; index++)
                     {
-                        x[index] = Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(Operations<A>.One, x[index]);
-                        isgn[index] = Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(x[index]);
+                        x[index] = Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.CopySign(Operations<A>.One, x[index]);
+                        isgn[index] = Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.RoundToInt32(x[index]);
                     }
                     kase = (2);
                     isave[0] = 4;
@@ -318,8 +318,8 @@ namespace Extreme
                 est = CoreImplementations<A>.Blas.OneNorm(n, x);
                 for (index = 0; index < n; index++)
                 {
-                    x[index] = Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(Operations<A>.One, x[index]);
-                    isgn[index] = Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(x[index]);
+                    x[index] = Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.CopySign(Operations<A>.One, x[index]);
+                    isgn[index] = Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.RoundToInt32(x[index]);
                 }
                 kase = (2);
                 isave[0] = 2;

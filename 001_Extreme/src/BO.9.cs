@@ -70,11 +70,11 @@ namespace Extreme {
                 info = -3;
             else if (norm != MatrixNorm.OneNorm && norm != MatrixNorm.OneNorm) info = -4; else if (n < 0) info = -5; else if (bandwidth < 0) info = -6; else if (leadingDimension < bandwidth + 1) info = -8;
             if (info != 0) {
-                CoreImplementations<A>.Blas.KC("DLATBS", -info);
+                CoreImplementations<A>.Blas.XERBLA("DLATBS", -info);
                 return;
             }
             if (n == 0) return;
-            smallNum = Operations<A>.Divide(dof('S'), dof('P'));
+            smallNum = Operations<A>.Divide(DLAMCH('S'), DLAMCH('P'));
             bigNum = Operations<A>.Divide(Operations<A>.One, smallNum);
             scale = Operations<A>.One;
             if (norm == MatrixNorm.OneNorm) {
@@ -416,7 +416,7 @@ namespace Extreme {
             A smallNum = Operations<A>.Zero;
             bool test = n > 0;
             if (!test) return;
-            smallNum = dof('S');
+            smallNum = DLAMCH('S');
             bigNum = Operations<A>.Divide(Operations<A>.One, smallNum);
             // Z adjusts the pair of limits together before they are used, so both must be passed
             // in.

@@ -63,8 +63,8 @@ namespace Extreme {
       A TempE = Operations<A>.Zero;
       A TempQ = Operations<A>.Zero;
       Info = 0;
-      Eps = BO<A>.dof('P');
-      SafMin = BO<A>.dof('S');
+      Eps = BO<A>.DLAMCH('P');
+      SafMin = BO<A>.DLAMCH('S');
       // Tol is a hundred machine epsilons. Tol2 is its square, so a test such as e <= Tol2*d
       // compares an entry with a product of two values of the same scale.
       Tol = Operations<A>.Multiply.Invoke(Eps, Operations<A>.FromInt32.Invoke(100));
@@ -72,7 +72,7 @@ namespace Extreme {
       // Check for input errors
       if (N < 0) {
         Info = -1;
-        Extreme.Mathematics.Generic.CoreImplementations<A>.Blas.KC("DLASQ2", 1);
+        Extreme.Mathematics.Generic.CoreImplementations<A>.Blas.XERBLA("DLASQ2", 1);
         return;
       } else if (N == 0) {
         return;
@@ -80,13 +80,13 @@ namespace Extreme {
         // 1-by-1 case.
         if (Operations<A>.LessThan.Invoke(Z[0], Operations<A>.Zero)) {
           Info = -201;
-          Extreme.Mathematics.Generic.CoreImplementations<A>.Blas.KC("DLASQ2", 2);
+          Extreme.Mathematics.Generic.CoreImplementations<A>.Blas.XERBLA("DLASQ2", 2);
         }
       } else if (N == 2) {
         // 2-by-2 case.
         if (Operations<A>.LessThan.Invoke(Z[1], Operations<A>.Zero) || Operations<A>.LessThan.Invoke(Z[2], Operations<A>.Zero)) {
           Info = -2;
-          Extreme.Mathematics.Generic.CoreImplementations<A>.Blas.KC("DLASQ2", 2);
+          Extreme.Mathematics.Generic.CoreImplementations<A>.Blas.XERBLA("DLASQ2", 2);
         } else {
           // Orders the two q values so that Z[0] is the larger one.
           if (Operations<A>.GreaterThan.Invoke(Z[2], Z[0])) {
@@ -126,12 +126,12 @@ namespace Extreme {
         for (I = 0; I < 2 * (N - 1); I += 2) {
           if (Operations<A>.LessThan.Invoke(Z[I], Operations<A>.Zero)) {
             Info = -201;
-            Extreme.Mathematics.Generic.CoreImplementations<A>.Blas.KC("DLASQ2", 2);
+            Extreme.Mathematics.Generic.CoreImplementations<A>.Blas.XERBLA("DLASQ2", 2);
             return;
           }
           if (Operations<A>.LessThan.Invoke(Z[I + 1], Operations<A>.Zero)) {
             Info = -202;
-            Extreme.Mathematics.Generic.CoreImplementations<A>.Blas.KC("DLASQ2", 2);
+            Extreme.Mathematics.Generic.CoreImplementations<A>.Blas.XERBLA("DLASQ2", 2);
             return;
           }
           D = Operations<A>.Add.Invoke(D, Z[I]);
@@ -144,7 +144,7 @@ namespace Extreme {
           // Input error codes are 200 plus the one-based position. For example, N = 3 with a
           // negative last q gives -205.
           Info = -(2 * N + 199);
-          Extreme.Mathematics.Generic.CoreImplementations<A>.Blas.KC("DLASQ2", 2);
+          Extreme.Mathematics.Generic.CoreImplementations<A>.Blas.XERBLA("DLASQ2", 2);
           return;
         }
         D = Operations<A>.Add.Invoke(D, Z[2 * N - 2]);

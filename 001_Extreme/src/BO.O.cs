@@ -46,12 +46,12 @@ internal partial class BO<A>
         }
         if (info != 0)
         {
-            CoreImplementations<A>.Blas.KC("ZGEQPF", -info);
+            CoreImplementations<A>.Blas.XERBLA("ZGEQPF", -info);
             return;
         }
 
         mn = Math.Min(m, n);
-        tol3z = Operations<A>.Sqrt(BO<A>.dof('E'));
+        tol3z = Operations<A>.Sqrt(BO<A>.DLAMCH('E'));
 
         //* Move initial columns up front
         itemp = 0;
@@ -208,7 +208,7 @@ internal partial class BO<A>
         }
         if (info != 0)
         {
-            CoreImplementations<A>.Blas.KC("ZGERQ2", -info);
+            CoreImplementations<A>.Blas.XERBLA("ZGERQ2", -info);
             return;
         }
         k = Math.Min(m, n);
@@ -295,7 +295,7 @@ internal partial class BO<A>
         }
         if (info != 0)
         {
-            CoreImplementations<A>.Blas.KC("ZGBCON", -info);
+            CoreImplementations<A>.Blas.XERBLA("ZGBCON", -info);
             return;
         }
 
@@ -313,7 +313,7 @@ internal partial class BO<A>
             return;
         }
 
-        smlnum = BO<A>.dof('S');
+        smlnum = BO<A>.DLAMCH('S');
 
         //* Estimate the norm of inv(A).
         ainvnm = Operations<A>.Zero;
@@ -455,7 +455,7 @@ internal partial class BO<A>
         }
         if (info != 0)
         {
-            CoreImplementations<A>.Blas.KC("ZGBTF2", -info);
+            CoreImplementations<A>.Blas.XERBLA("ZGBTF2", -info);
             return;
         }
 

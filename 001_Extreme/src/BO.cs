@@ -53,7 +53,7 @@ namespace Extreme
             A scaledDenominator = Operations<A>.Zero;
             A scaledNumerator = Operations<A>.Zero;
             A multiplier = Operations<A>.Zero;
-            smallNumber = BO<A>.dof('S');
+            smallNumber = BO<A>.DLAMCH('S');
             bigNumber = Operations<A>.Divide.Invoke(Operations<A>.One, smallNumber);
             // Z may adjust both limits together, so bigNumber is not necessarily exactly
             // 1/smallNumber afterwards.
@@ -101,7 +101,7 @@ namespace Extreme
             A oldEstimate = Operations<A>.Zero;
             A safeMinimum = Operations<A>.Zero;
             A candidate = Operations<A>.Zero;
-            safeMinimum = BO<A>.dof('S');
+            safeMinimum = BO<A>.DLAMCH('S');
             // First call: work becomes the uniform vector with every entry 1/count, so for count 4
             // each entry is 0.25.
             if (request == 0) {

@@ -91,7 +91,7 @@ namespace Extreme
             // smallNumber and bigNumber are reciprocals. They are the thresholds for every
             // overflow test below. sMin is never below smallNumber, so dividing by a perturbed
             // pivot stays finite.
-            smallNumber = Operations<A>.Multiply(Operations<A>.FromInt32(2), dof('S'));
+            smallNumber = Operations<A>.Multiply(Operations<A>.FromInt32(2), DLAMCH('S'));
             bigNumber = Operations<A>.Divide(Operations<A>.One, smallNumber);
             sMin = Operations<A>.Max(minimumSingular, smallNumber);
             info = 0;

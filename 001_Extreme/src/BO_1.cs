@@ -34,15 +34,15 @@ namespace Extreme {
             // A bad argument is reported through the error handler and nothing else is done, so
             // the out values stay at zero.
             if (info != 0) {
-                Extreme.Mathematics.Generic.CoreImplementations<A>.Blas.KC("ZGGSVD", -info);
+                Extreme.Mathematics.Generic.CoreImplementations<A>.Blas.XERBLA("ZGGSVD", -info);
                 return;
             }
             // The one-norms set the rank tolerances. realWork is used here only as scratch, since
             // later steps overwrite it.
             A normA = BO<A>.O(Extreme.Mathematics.MatrixNorm.OneNorm, rowCountA, columnCount, matrixA, realWork);
             A normB = BO<A>.O(Extreme.Mathematics.MatrixNorm.OneNorm, rowCountB, columnCount, matrixB, realWork);
-            A precision = BO<A>.dof('P');
-            A safeMinimum = BO<A>.dof('S');
+            A precision = BO<A>.DLAMCH('P');
+            A safeMinimum = BO<A>.DLAMCH('S');
             // Tolerance is max(m, n) * max(norm, safe minimum) * precision. Flooring the norm at
             // the safe minimum keeps a zero matrix from getting a zero tolerance. For example,
             // with m = 4, n = 3, norm 2 and a precision near 1e-16, the tolerance is about 8e-16.
@@ -97,7 +97,7 @@ namespace Extreme {
             else if (order < 0) info = -2;
             else if (leadingDimension < System.Math.Max(1, order)) info = -4;
             if (info != 0) {
-                Extreme.Mathematics.Generic.CoreImplementations<A>.Blas.KC("ZHETF2", -info);
+                Extreme.Mathematics.Generic.CoreImplementations<A>.Blas.XERBLA("ZHETF2", -info);
                 return;
             }
             // alpha = (1 + sqrt 17) / 8, about 0.6404. This constant bounds element growth under
@@ -351,12 +351,12 @@ namespace Extreme {
             else if (workLength < 1 && !workQuery) info = -7;
             if (info == 0) {
                 // Ask for the tuned block size for this routine and triangle.
-                blockSize = BO<A>.Z(1, "ZHETRF", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(storedTriangle).ToString(), order, -1, -1, -1);
+                blockSize = BO<A>.Z(1, "ZHETRF", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(storedTriangle).ToString(), order, -1, -1, -1);
                 optimalWorkLength = order * blockSize;
                 work[0] = Extreme.Mathematics.Operations<Extreme.Mathematics.Complex<A>>.FromInt32.Invoke(optimalWorkLength);
             }
             if (info != 0) {
-                Extreme.Mathematics.Generic.CoreImplementations<A>.Blas.KC("ZHETRF", -info);
+                Extreme.Mathematics.Generic.CoreImplementations<A>.Blas.XERBLA("ZHETRF", -info);
                 return;
             }
             if (workQuery) return;
@@ -368,7 +368,7 @@ namespace Extreme {
             if (blockSize > 1 && blockSize < order) {
                 if (workLength < workLeadingDimension * blockSize) {
                     blockSize = System.Math.Max(workLength / workLeadingDimension, 1);
-                    minimumBlockSize = System.Math.Max(2, BO<A>.Z(2, "ZHETRF", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(storedTriangle).ToString(), order, -1, -1, -1));
+                    minimumBlockSize = System.Math.Max(2, BO<A>.Z(2, "ZHETRF", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(storedTriangle).ToString(), order, -1, -1, -1));
                 }
             }
             if (blockSize < minimumBlockSize) blockSize = order;

@@ -78,14 +78,14 @@ Array1D<Complex<A>> eigenvalues, int iloz, int ihiz, Array2D<Complex<A>> z, Arra
             } else {
                 info = 0;
                 if (computeSchur) {
-                    jbcmpz = ManagedLapack.KC(jbcmpz, 0, 'S');
+                    jbcmpz = ManagedLapack.ReplaceCharacter(jbcmpz, 0, 'S');
                 } else {
-                    jbcmpz = ManagedLapack.KC(jbcmpz, 0, 'E');
+                    jbcmpz = ManagedLapack.ReplaceCharacter(jbcmpz, 0, 'E');
                 }
                 if (computeVectors) {
-                    jbcmpz = ManagedLapack.KC(jbcmpz, 1, 'V');
+                    jbcmpz = ManagedLapack.ReplaceCharacter(jbcmpz, 1, 'V');
                 } else {
-                    jbcmpz = ManagedLapack.KC(jbcmpz, 1, 'N');
+                    jbcmpz = ManagedLapack.ReplaceCharacter(jbcmpz, 1, 'N');
                 }
                 // Every tuning value comes from Z by an integer selector; the two-character jbcmpz
                 // encodes the job (Schur or eigenvalues only, vectors or none) for that lookup.
@@ -349,10 +349,10 @@ int nv, Array2D<Complex<A>> wv, Array1D<Complex<A>> work, int lwork) {
             work[0] = Complex<A>.One;
             if (top > bottom) return;
             if (windowSize < 1) return;
-            safeMin = dof('S');
+            safeMin = DLAMCH('S');
             safeMax = Operations<A>.Divide(Operations<A>.One, safeMin);
             Z(ref safeMin, ref safeMax);
-            ulp = dof('P');
+            ulp = DLAMCH('P');
             // Any value smaller than smallNum is treated as negligible, even when ulp times the
             // entry underflows.
             smallNum = Operations<A>.Multiply(safeMin, Operations<A>.Divide(Operations<A>.FromInt32(n), ulp));

@@ -16,7 +16,7 @@ internal partial class BO<A>{
 /// </summary>
 public static void O(MatrixTriangle Uplo, int N,Array2D<A> Matrix,Array1D<int> Ipiv,A Anorm,out A Rcond,Array1D<A> Work,Array1D<int> IWork,out int Info){int J,Kstep;
 	A Akm1k;      Array1D<int> Isave=new Array1D<int>(3);Int32 LDA=Matrix.LeadingDimension; Rcond=Operations<A>.Zero;Info = 0;
-        bool Upper=Uplo==MatrixTriangle.Upper;bool Valid=Upper || Uplo==MatrixTriangle.Lower; if (!Valid)Info=-1;else if (N<0)Info=-2;else if (LDA<Math.Max(1,N))Info=-4; else if(Operations<A>.LessThan.Invoke(Anorm,Operations<A>.Zero))Info=-6;if(Info!=0){CoreImplementations<A>.Blas.KC("DSYCON",-Info);return;}else{
+        bool Upper=Uplo==MatrixTriangle.Upper;bool Valid=Upper || Uplo==MatrixTriangle.Lower; if (!Valid)Info=-1;else if (N<0)Info=-2;else if (LDA<Math.Max(1,N))Info=-4; else if(Operations<A>.LessThan.Invoke(Anorm,Operations<A>.Zero))Info=-6;if(Info!=0){CoreImplementations<A>.Blas.XERBLA("DSYCON",-Info);return;}else{
       // Quick return if possible
       Rcond=Operations<A>.Zero;if(N==0) {Rcond = Operations<A>.One; return;}else if(Operations<A>.LessThanOrEqual.Invoke(Anorm,Operations<A>.Zero)) return;
       // Check that the diagonal matrix D is nonsingular
@@ -29,7 +29,7 @@ public static void O(MatrixTriangle Uplo, int N,Array2D<A> Matrix,Array1D<int> I
                 /// reflectors; D receives the diagonal, E the off-diagonal, Tau the reflector
                 /// scalars, and the reflector vectors overwrite the unused triangle.
                 /// </summary>
-                public static void V(MatrixTriangle Uplo,Int32 N,Array2D<A> Matrix,Array1D<A> D,Array1D<A> E,Array1D<A> Tau, out Int32 Info){Info=0;bool Upper=false,Valid=false;int J;A Alpha=Operations<A>.Zero;A T=Operations<A>.Zero;int LDA=Matrix.LeadingDimension;Upper=(Uplo==MatrixTriangle.Upper);Valid=(Upper || Uplo==MatrixTriangle.Lower);if(!Valid) Info=-1;else if(N<0)Info=-2;else if((LDA<Math.Max(1,N)))Info=-4;if(Info!=0){CoreImplementations<A>.Blas.KC("DSYTD2",-Info);return;}else{if(N<=0)return;if(Upper){
+                public static void V(MatrixTriangle Uplo,Int32 N,Array2D<A> Matrix,Array1D<A> D,Array1D<A> E,Array1D<A> Tau, out Int32 Info){Info=0;bool Upper=false,Valid=false;int J;A Alpha=Operations<A>.Zero;A T=Operations<A>.Zero;int LDA=Matrix.LeadingDimension;Upper=(Uplo==MatrixTriangle.Upper);Valid=(Upper || Uplo==MatrixTriangle.Lower);if(!Valid) Info=-1;else if(N<0)Info=-2;else if((LDA<Math.Max(1,N)))Info=-4;if(Info!=0){CoreImplementations<A>.Blas.XERBLA("DSYTD2",-Info);return;}else{if(N<=0)return;if(Upper){
 // Reduce the upper triangle of a.
                for(J=N-2;J>=0;J-- ){
                // generate elementary reflector h(i) = i - tau * v * v**T to annihilate a(1:i-1,i+1)
@@ -70,11 +70,11 @@ public static void O(MatrixTriangle Uplo, int N,Array2D<A> Matrix,Array1D<int> I
                 public static void Z(MatrixTriangle Uplo, Int32 N,Array2D<A> Matrix,Array1D<A> D, Array1D<A> E, Array1D<A> Tau, Array1D<A> Work,Int32 Lwork,out Int32 Info){Info=0;bool Lquery=false;bool Upper=false;bool Valid=false;Int32 Nb=0;Int32 Nbmin=0;Int32 Ldwork=0;Int32 Lwkopt=0;Int32 Iinfo=0;Int32 Iws=0;Int32 I=0;Int32 J=0;Int32 Kk=0;Int32 Nx=0;Int32 LDA;
          LDA=Matrix.LeadingDimension;Upper=(Uplo==MatrixTriangle.Upper);Lquery=Lwork==-1;Valid=Upper || Uplo==MatrixTriangle.Lower;if(!Valid)Info=-1;else if(N<0)Info=-2;else if((LDA<Math.Max(1,N)))Info=-4;else if((Lwork<1)&&!(Lquery)) Info=-9;if(Info==0)  {
                //  determine the block size.
-               Nb = BO<A>.Z(1,     "DSYTRD", (ManagedLapack.KC(Uplo)).ToString(),N,-1,-1, -1);Lwkopt = N * Nb;Work[0] = Operations<A>.FromInt32.Invoke(Lwkopt ); }if(Info!=0){CoreImplementations<A>.Blas.KC("DSYTRD",-Info);return;}else if(Lquery)return;else{// Quick return if possible
+               Nb = BO<A>.Z(1,     "DSYTRD", (ManagedLapack.ToLapackChar(Uplo)).ToString(),N,-1,-1, -1);Lwkopt = N * Nb;Work[0] = Operations<A>.FromInt32.Invoke(Lwkopt ); }if(Info!=0){CoreImplementations<A>.Blas.XERBLA("DSYTRD",-Info);return;}else if(Lquery)return;else{// Quick return if possible
          if(N==0){ Work[0]=Operations<A>.FromInt32.Invoke(1);return;}
                // If Lwork is smaller than N*Nb, the block size shrinks to Lwork/N; if that falls
                // below the minimum block size, Nx = N and the whole reduction runs unblocked.
-               Nx = N; Iws = 1;if(Nb>1&& Nb<N){Nx=Math.Max(Nb,BO<A>.Z(3,     "DSYTRD", (ManagedLapack.KC(Uplo)).ToString(),N,-1,-1, -1));if(Nx<N){Ldwork =N;Iws = Ldwork * Nb;if(Lwork<Iws){ Nb=Math.Max(Lwork / Ldwork, 1);Nbmin = BO<A>.Z(2,     "DSYTRD", (ManagedLapack.KC(Uplo)).ToString(),N,-1,-1, -1);if(Nb<Nbmin)Nx= N;}}else{ Nx=N;}}else Nb = 1;if(Upper){// Reduce the upper triangle of a.
+               Nx = N; Iws = 1;if(Nb>1&& Nb<N){Nx=Math.Max(Nb,BO<A>.Z(3,     "DSYTRD", (ManagedLapack.ToLapackChar(Uplo)).ToString(),N,-1,-1, -1));if(Nx<N){Ldwork =N;Iws = Ldwork * Nb;if(Lwork<Iws){ Nb=Math.Max(Lwork / Ldwork, 1);Nbmin = BO<A>.Z(2,     "DSYTRD", (ManagedLapack.ToLapackChar(Uplo)).ToString(),N,-1,-1, -1);if(Nb<Nbmin)Nx= N;}}else{ Nx=N;}}else Nb = 1;if(Upper){// Reduce the upper triangle of a.
                   // columns 1:kk are handled by the unblocked method.
                   Kk = N - ((N - Nx + Nb - 1) / Nb) * Nb;
                   for(I = N - Nb; I >= Kk; I -= Nb){
@@ -106,17 +106,17 @@ public static void O(MatrixTriangle Uplo, int N,Array2D<A> Matrix,Array1D<int> I
                 /// N=10 needs 261 and 53.
                 /// </summary>
                 public static void O(Char Jobz,MatrixTriangle Uplo,Int32 N,Array2D<A> Matrix,Array1D<A> Wk,Array1D<A> Work,Int32 Lwork,Array1D<Int32> IWork,Int32 Liwork, out Int32 Info){bool Wantz=false;bool Lquery=false;bool Lower=false;Int32 Lopt=0;Int32 Lwmin=0;Int32 Liopt=0;Int32 Liwmin=0;Int32 Iscale=0;Int32 Iinfo=0;
-   Int32 Inde=0;Int32 Indtau=0;Int32 Indwrk=0;Int32 Llwork=0;Int32 Indwk2=0;Int32 Llwrk2=0;A SafMin=Operations<A>.Zero;A Eps=Operations<A>.Zero;A SmLnm=Operations<A>.Zero;A BgNrm=Operations<A>.Zero;A Anrm=Operations<A>.Zero;A RMax=Operations<A>.Zero;A RMin=Operations<A>.Zero;A Sigma=Operations<A>.Zero;Int32 LDA=Matrix.LeadingDimension;Wantz=((Jobz=='V'));Lower=(Uplo==MatrixTriangle.Lower); Lquery = (Lwork == -1 || Liwork == -1);Info = 0; if (!(Wantz || (Jobz=='N'))) Info=-1; else if (!(Lower || Uplo==MatrixTriangle.Upper)) Info=-2;else if (N<0) Info=-3; else  if (LDA<Math.Max(1,N)) Info=-5;if (Info==0){if (N<=1){ Liwmin = 1;Lwmin = 1;Lopt = Lwmin;Liopt = Liwmin;}else{if (Wantz){ Liwmin =5* N+3;Lwmin=6*N+2* (int)Elementary.Pow(N,2)+1;}else  { Liwmin = 1; Lwmin = 2*N+1;}Lopt = Math.Max(Lwmin,2*N+BO<A>.Z(1,     "DSYTRD", (ManagedLapack.KC(Uplo)).ToString(), N, -1 , -1 ,-1));Liopt = Liwmin;}Work[0] = Operations<A>.FromInt32.Invoke(( Lopt ));IWork[0] = Liopt;if (Lwork < Lwmin && !(Lquery)) Info = -8;else if (Liwork < Liwmin && !(Lquery)) Info = -10;}if (Info!=0){CoreImplementations<A>.Blas.KC("DSYEVD",-Info);return;}else if (Lquery)return;else{// Quick return if possible
+   Int32 Inde=0;Int32 Indtau=0;Int32 Indwrk=0;Int32 Llwork=0;Int32 Indwk2=0;Int32 Llwrk2=0;A SafMin=Operations<A>.Zero;A Eps=Operations<A>.Zero;A SmLnm=Operations<A>.Zero;A BgNrm=Operations<A>.Zero;A Anrm=Operations<A>.Zero;A RMax=Operations<A>.Zero;A RMin=Operations<A>.Zero;A Sigma=Operations<A>.Zero;Int32 LDA=Matrix.LeadingDimension;Wantz=((Jobz=='V'));Lower=(Uplo==MatrixTriangle.Lower); Lquery = (Lwork == -1 || Liwork == -1);Info = 0; if (!(Wantz || (Jobz=='N'))) Info=-1; else if (!(Lower || Uplo==MatrixTriangle.Upper)) Info=-2;else if (N<0) Info=-3; else  if (LDA<Math.Max(1,N)) Info=-5;if (Info==0){if (N<=1){ Liwmin = 1;Lwmin = 1;Lopt = Lwmin;Liopt = Liwmin;}else{if (Wantz){ Liwmin =5* N+3;Lwmin=6*N+2* (int)Elementary.Pow(N,2)+1;}else  { Liwmin = 1; Lwmin = 2*N+1;}Lopt = Math.Max(Lwmin,2*N+BO<A>.Z(1,     "DSYTRD", (ManagedLapack.ToLapackChar(Uplo)).ToString(), N, -1 , -1 ,-1));Liopt = Liwmin;}Work[0] = Operations<A>.FromInt32.Invoke(( Lopt ));IWork[0] = Liopt;if (Lwork < Lwmin && !(Lquery)) Info = -8;else if (Liwork < Liwmin && !(Lquery)) Info = -10;}if (Info!=0){CoreImplementations<A>.Blas.XERBLA("DSYEVD",-Info);return;}else if (Lquery)return;else{// Quick return if possible
          if(N==0)return;
       // A 1x1 matrix is its own eigenvalue, and its eigenvector is simply one.
       if(N==1){ Wk[0]=Matrix[0,0];if(Wantz)Matrix[0,0] = Operations<A>.One;return;}
       //  get machine constants.
-      SafMin = BO<A>.dof('S');Eps = BO<A>.dof('P');// Scale matrix to allowable range, if necessary.
+      SafMin = BO<A>.DLAMCH('S');Eps = BO<A>.DLAMCH('P');// Scale matrix to allowable range, if necessary.
             // The limits RMin = sqrt(SafMin/Eps) and RMax = 1/RMin keep the largest element in a
             // range where the reduction neither underflows nor overflows; Sigma scales it into
             // that range.
             SmLnm = (Operations<A>.Divide.Invoke(SafMin,Eps));
-      BgNrm = (Operations<A>.Divide.Invoke(Operations<A>.One,SmLnm));RMin = (Operations<A>.Sqrt(SmLnm));RMax = (Operations<A>.Sqrt(BgNrm));Anrm =BO<A>.O(MatrixNorm.Maximum, Uplo, N,    Matrix, Work);Iscale = 0;if(Operations<A>.GreaterThan.Invoke(Anrm,Operations<A>.Zero)  && Operations<A>.LessThan.Invoke(Anrm,RMin)){Iscale = 1;Sigma = (Operations<A>.Divide.Invoke(RMin,Anrm));}else if(Operations<A>.GreaterThan.Invoke(Anrm,RMax)){ Iscale = 1;   Sigma = (Operations<A>.Divide.Invoke(RMax,Anrm)); }if(Iscale==1){ BO<A>.O(ManagedLapack.KC(Uplo), 0,0, Operations<A>.One,Sigma, N, N, Matrix, out Info);}// Call DSYTRD to reduce symmetric matrix to tridiagonal form
+      BgNrm = (Operations<A>.Divide.Invoke(Operations<A>.One,SmLnm));RMin = (Operations<A>.Sqrt(SmLnm));RMax = (Operations<A>.Sqrt(BgNrm));Anrm =BO<A>.O(MatrixNorm.Maximum, Uplo, N,    Matrix, Work);Iscale = 0;if(Operations<A>.GreaterThan.Invoke(Anrm,Operations<A>.Zero)  && Operations<A>.LessThan.Invoke(Anrm,RMin)){Iscale = 1;Sigma = (Operations<A>.Divide.Invoke(RMin,Anrm));}else if(Operations<A>.GreaterThan.Invoke(Anrm,RMax)){ Iscale = 1;   Sigma = (Operations<A>.Divide.Invoke(RMax,Anrm)); }if(Iscale==1){ BO<A>.O(ManagedLapack.ToLapackChar(Uplo), 0,0, Operations<A>.One,Sigma, N, N, Matrix, out Info);}// Call DSYTRD to reduce symmetric matrix to tridiagonal form
          // Work is laid out as E (N elements), Tau (N), then either the workspace of the reduction
          // or an N-by-N eigenvector matrix followed by the remaining space at Indwk2.
          Inde = 0;

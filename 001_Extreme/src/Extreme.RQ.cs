@@ -315,9 +315,9 @@ namespace Extreme
                     b = (-c);
                     c = (0.0);
                 }
-                else if (a - d == 0 && ManagedLapack.KC(1.0, b) != ManagedLapack.KC(1.0, c))
+                else if (a - d == 0 && ManagedLapack.CopySign(1.0, b) != ManagedLapack.CopySign(1.0, c))
                 {
-                    // Equal diagonal with differing KC results for b and c already satisfies the
+                    // Equal diagonal with differing CopySign results for b and c already satisfies the
                     // standard form, so no rotation is applied.
                     cs = (1.0);
                     sn = (0.0);
@@ -327,9 +327,9 @@ namespace Extreme
                     temp = a - d;
                     p = 0.5 * temp;
                     bcmax = (Math.Max(Math.Abs(b), Math.Abs(c)));
-                    // bcmis carries the KC factors of both b and c, so the product bcmax·bcmis
+                    // bcmis carries the CopySign factors of both b and c, so the product bcmax·bcmis
                     // equals b·c.
-                    bcmis = (Math.Min(Math.Abs(b), Math.Abs(c)) * ManagedLapack.KC(1.0, b) * ManagedLapack.KC(1.0, c));
+                    bcmis = (Math.Min(Math.Abs(b), Math.Abs(c)) * ManagedLapack.CopySign(1.0, b) * ManagedLapack.CopySign(1.0, c));
                     scale = (Math.Max(Math.Abs(p), bcmax));
                     // z is (p² + b·c)/scale. Dividing before multiplying keeps the terms near
                     // scale in size, so large entries do not overflow.
@@ -340,7 +340,7 @@ namespace Extreme
                     {
                         // sqrt(scale)·sqrt(z) restores sqrt(p² + b·c) without forming the unscaled
                         // product.
-                        z = (p + ManagedLapack.KC((Math.Sqrt(scale)) * Math.Sqrt(z), p));
+                        z = (p + ManagedLapack.CopySign((Math.Sqrt(scale)) * Math.Sqrt(z), p));
                         a = (d + z);
                         // d - b·c/z yields the second eigenvalue. Written as bcmax/z·bcmis, it
                         // avoids forming b·c directly.
@@ -358,7 +358,7 @@ namespace Extreme
                         sigma = b + c;
                         tau = (V(sigma, temp));
                         cs = (Math.Sqrt(0.5 * (1.0 + Math.Abs(sigma) / tau)));
-                        sn = (-p / (tau * cs) * ManagedLapack.KC(1, sigma));
+                        sn = (-p / (tau * cs) * ManagedLapack.CopySign(1, sigma));
                         // First compute M·R, then Rᵀ·(M·R). Each of the four products must read
                         // the values from before this step, which is why aa..dd are temporaries.
                         aa = (a * cs) + (b * sn);
@@ -378,13 +378,13 @@ namespace Extreme
                         {
                             if (!(b == 0))
                             {
-                                // Equal KC results for b and c mean the pair is real after all. A
+                                // Equal CopySign results for b and c mean the pair is real after all. A
                                 // second rotation (cs1, sn1) splits it into temp ± p and zeroes c.
-                                if (ManagedLapack.KC(1.0, b) == ManagedLapack.KC(1.0, c))
+                                if (ManagedLapack.CopySign(1.0, b) == ManagedLapack.CopySign(1.0, c))
                                 {
                                     sab = (Math.Sqrt((Math.Abs(b))));
                                     sac = (Math.Sqrt((Math.Abs(c))));
-                                    p = (ManagedLapack.KC(sab * sac, c));
+                                    p = (ManagedLapack.CopySign(sab * sac, c));
                                     tau = (1.0 / Math.Sqrt(Math.Abs(b + c)));
                                     a = temp + p;
                                     d = temp - p;

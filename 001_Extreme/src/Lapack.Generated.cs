@@ -127,8 +127,8 @@ namespace Extreme { internal partial class BO<A> {
             } else {
                 // beta takes the sign opposite to alpha so that beta - alpha never cancels; |beta|
                 // is the hypotenuse of alpha and the tail norm.
-                beta = (Extreme.Mathematics.Operations<A>.Negate.Invoke(Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(doa(alpha, xnorm), alpha)));
-                safmin = Extreme.Mathematics.Operations<A>.Divide.Invoke (BO<A>.dof('S'), BO<A>.dof('E'));
+                beta = (Extreme.Mathematics.Operations<A>.Negate.Invoke(Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.CopySign(doa(alpha, xnorm), alpha)));
+                safmin = Extreme.Mathematics.Operations<A>.Divide.Invoke (BO<A>.DLAMCH('S'), BO<A>.DLAMCH('E'));
                 knt = 0;
                 // If |beta| is below safmin, 1/(alpha - beta) and tau can lose accuracy, so x,
                 // alpha and beta are scaled up by 1/safmin until beta is no longer tiny.
@@ -145,7 +145,7 @@ namespace Extreme { internal partial class BO<A> {
                     // After scaling, the norm and beta are recomputed from the scaled data, not
                     // just multiplied, so that they stay consistent with the scaled x.
                     xnorm = Extreme.Mathematics.Generic.CoreImplementations<A>.Blas.TwoNorm(n - 1, x);
-                    beta = (Extreme.Mathematics.Operations<A>.Negate.Invoke(Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(doa(alpha, xnorm), alpha)));
+                    beta = (Extreme.Mathematics.Operations<A>.Negate.Invoke(Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.CopySign(doa(alpha, xnorm), alpha)));
                 }
                 // tau = (beta - alpha)/beta always lies in [1, 2] when x is nonzero; for example
                 // alpha = 3 and tail norm 4 give beta = -5 and tau = 1.6.

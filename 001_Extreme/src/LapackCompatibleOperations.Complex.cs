@@ -150,7 +150,7 @@ namespace Extreme
             test = (info == 0);
             if (!test)
             {
-                Extreme.Mathematics.CoreImplementations.LinearAlgebra.KC("ZSTEDC", -info);
+                Extreme.Mathematics.CoreImplementations.LinearAlgebra.XERBLA("ZSTEDC", -info);
                 return;
             }
             // A query returns only after the other arguments have passed validation.
@@ -341,7 +341,7 @@ namespace Extreme
             test = info == 0;
             if (!test)
             {
-                operations.KC("ZTRTI2", -info);
+                operations.XERBLA("ZTRTI2", -info);
             }
             else if (upper)
             {
@@ -429,7 +429,7 @@ namespace Extreme
             test = info == 0;
             if (!test)
             {
-                operations.KC("ZTRTRI", -info);
+                operations.XERBLA("ZTRTRI", -info);
                 return;
             }
 
@@ -449,7 +449,7 @@ namespace Extreme
             }
 
             // Determine the block size for this environment.
-            nb = RQ.Z(1, "ZTRTRI", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(uplo).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(diag).ToString(), n, -1, -1, -1);
+            nb = RQ.Z(1, "ZTRTRI", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(uplo).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(diag).ToString(), n, -1, -1, -1);
             // Blocking is used only when 1 < nb < n. Otherwise the unblocked routine handles the
             // whole matrix.
             test = nb > 1 && nb < n;
@@ -554,7 +554,7 @@ namespace Extreme
             test = info == 0;
             if (!test)
             {
-                Extreme.Mathematics.CoreImplementations.LinearAlgebra.KC("ZTREXC", -info);
+                Extreme.Mathematics.CoreImplementations.LinearAlgebra.XERBLA("ZTREXC", -info);
                 return;
             }
 
@@ -712,7 +712,7 @@ namespace Extreme
             test = info == 0;
             if (!test)
             {
-                operations.KC("ZTREVC", -info);
+                operations.XERBLA("ZTREVC", -info);
                 return;
             }
 

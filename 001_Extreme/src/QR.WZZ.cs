@@ -75,7 +75,7 @@ namespace Extreme
 			}
 
 			if (info != 0) {
-				CoreImplementations.LinearAlgebra.KC("ZPOCON", -info);
+				CoreImplementations.LinearAlgebra.XERBLA("ZPOCON", -info);
 				return;
 			}
 
@@ -182,7 +182,7 @@ namespace Extreme
 			}
 
 			if (info != 0) {
-				kernel.KC("ZPOTRF", -info);
+				kernel.XERBLA("ZPOTRF", -info);
 				return;
 			}
 
@@ -192,7 +192,7 @@ namespace Extreme
 			}
 
 			// Determine the block size for this environment.
-			nb = Z(1, "ZPOTRF", ManagedLapack.KC(uplo).ToString(), n, -1, -1, -1);
+			nb = Z(1, "ZPOTRF", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1);
 
 			// The unblocked routine is used when the block size is trivial or at least n, since
 			// blocking would then give no gain.
@@ -289,7 +289,7 @@ namespace Extreme
 			}
 
 			if (info != 0) {
-				CoreImplementations.LinearAlgebra.KC("ZPOTRI", -info);
+				CoreImplementations.LinearAlgebra.XERBLA("ZPOTRI", -info);
 				return;
 			}
 
@@ -357,7 +357,7 @@ namespace Extreme
 			}
 
 			if (info != 0) {
-				kernel.KC("ZPOTRS", -info);
+				kernel.XERBLA("ZPOTRS", -info);
 				return;
 			}
 
@@ -474,7 +474,7 @@ namespace Extreme
 				info = -6;
 			}
 			if (info != 0) {
-				CoreImplementations.LinearAlgebra.KC("ZSTEQR", -info);
+				CoreImplementations.LinearAlgebra.XERBLA("ZSTEQR", -info);
 				return;
 			}
 
@@ -637,7 +637,7 @@ namespace Extreme
 						// Form shift.
 						g = (diag[l + 1] - p) / (2d * e[l]);
 						r = V(g, 1d);
-						g = diag[m] - p + e[l] / (g + ManagedLapack.KC(r, g));
+						g = diag[m] - p + e[l] / (g + ManagedLapack.CopySign(r, g));
 
 						s = 1d;
 						c = 1d;
@@ -743,7 +743,7 @@ namespace Extreme
 						r = V(g, 1d);
 						// This is the mirror of the QL shift, taken from the trailing 2-by-2 block
 						// for the QR direction.
-						g = diag[m] - p + e[l - 1] / (g + ManagedLapack.KC(r, g));
+						g = diag[m] - p + e[l - 1] / (g + ManagedLapack.CopySign(r, g));
 
 						s = 1d;
 						c = 1d;

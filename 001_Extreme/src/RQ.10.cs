@@ -40,7 +40,7 @@ namespace Extreme
 
 			if (info != 0)
 			{
-				CoreLinearAlgebra.KC("ZTRCON", -info);
+				CoreLinearAlgebra.XERBLA("ZTRCON", -info);
 				return;
 			}
 			if (size == 0)
@@ -111,7 +111,7 @@ namespace Extreme
 
 			if (info != 0)
 			{
-				CoreLinearAlgebra.KC("ZTRTRS", -info);
+				CoreLinearAlgebra.XERBLA("ZTRTRS", -info);
 				return;
 			}
 			if (size == 0)
@@ -164,7 +164,7 @@ namespace Extreme
 
 			if (info != 0)
 			{
-				CoreLinearAlgebra.KC("ZTBCON", -info);
+				CoreLinearAlgebra.XERBLA("ZTBCON", -info);
 				return;
 			}
 			if (size == 0)
@@ -229,7 +229,7 @@ namespace Extreme
 
 			if (info != 0)
 			{
-				CoreLinearAlgebra.KC("ZTBTRS", -info);
+				CoreLinearAlgebra.XERBLA("ZTBTRS", -info);
 				return;
 			}
 			if (size == 0)
@@ -280,7 +280,7 @@ namespace Extreme
 
 			if (info != 0)
 			{
-				CoreLinearAlgebra.KC("ZUNM2R", -info);
+				CoreLinearAlgebra.XERBLA("ZUNM2R", -info);
 				return;
 			}
 			// Any empty dimension leaves the target unchanged.
@@ -381,14 +381,14 @@ namespace Extreme
 			{
 				// The size is capped at 64 so that a block always fits the fixed triangular
 				// factor.
-				blockSize = Math.Min(64, Z(1, "ZUNMQR", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(transpose).ToString(), rows, columns, reflectors, -1));
+				blockSize = Math.Min(64, Z(1, "ZUNMQR", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(transpose).ToString(), rows, columns, reflectors, -1));
 				workSize = Math.Max(1, workOrder)*blockSize;
 				// The optimal work length is reported even when the call is only a size query.
 				work[0] = new DoubleComplex(workSize);
 			}
 			if (info != 0)
 			{
-				CoreLinearAlgebra.KC("ZUNMQR", -info);
+				CoreLinearAlgebra.XERBLA("ZUNMQR", -info);
 				return;
 			}
 			if (workQuery)
@@ -408,7 +408,7 @@ namespace Extreme
 				if (workLength < workOrder*blockSize)
 				{
 					blockSize = workLength/workLeadingDimension;
-					minimumBlockSize = Math.Max(2, Z(2, "ZUNMQR", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(transpose).ToString(), rows, columns, reflectors, -1));
+					minimumBlockSize = Math.Max(2, Z(2, "ZUNMQR", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(transpose).ToString(), rows, columns, reflectors, -1));
 				}
 			}
 
@@ -513,15 +513,15 @@ namespace Extreme
 			{
 				int blockSize;
 				if (left)
-					blockSize = Z(1, "ZUNMQR", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(transpose).ToString(), reflectorCount, columns, reflectorCount, -1);
+					blockSize = Z(1, "ZUNMQR", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(transpose).ToString(), reflectorCount, columns, reflectorCount, -1);
 				else
-					blockSize = Z(1, "ZUNMQR", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(transpose).ToString(), rows, reflectorCount, reflectorCount, -1);
+					blockSize = Z(1, "ZUNMQR", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(transpose).ToString(), rows, reflectorCount, reflectorCount, -1);
 				workSize = Math.Max(1, workOrder)*blockSize;
 				work[0] = new DoubleComplex(workSize);
 			}
 			if (info != 0)
 			{
-				CoreLinearAlgebra.KC("ZUNMHR", -info);
+				CoreLinearAlgebra.XERBLA("ZUNMHR", -info);
 				return;
 			}
 			if (workQuery)
@@ -571,7 +571,7 @@ namespace Extreme
 
 			if (info != 0)
 			{
-				CoreLinearAlgebra.KC("ZUNG2R", -info);
+				CoreLinearAlgebra.XERBLA("ZUNG2R", -info);
 				return;
 			}
 			// With no columns requested, there is nothing to build.

@@ -72,11 +72,11 @@ namespace Extreme
                 info = -8;
             }
 
-            // Errors are reported through LinearAlgebra.KC with the positive position of the
+            // Errors are reported through LinearAlgebra.XERBLA with the positive position of the
             // offending argument; info keeps the negative value.
             if (info != 0)
             {
-                LinearAlgebra.KC("ZUNGQR", -info);
+                LinearAlgebra.XERBLA("ZUNGQR", -info);
                 return;
             }
             else if (lquery)
@@ -251,7 +251,7 @@ namespace Extreme
 
             if (info != 0)
             {
-                LinearAlgebra.KC("ZUNGHR", -info);
+                LinearAlgebra.XERBLA("ZUNGHR", -info);
                 return;
             }
             else if (lquery)
@@ -352,7 +352,7 @@ namespace Extreme
 
             if (info != 0)
             {
-                LinearAlgebra.KC("ZUNGL2", -info);
+                LinearAlgebra.XERBLA("ZUNGL2", -info);
                 return;
             }
 
@@ -475,7 +475,7 @@ namespace Extreme
 
             if (info != 0)
             {
-                LinearAlgebra.KC("ZUNGLQ", -info);
+                LinearAlgebra.XERBLA("ZUNGLQ", -info);
                 return;
             }
             else if (lquery)
@@ -680,7 +680,7 @@ namespace Extreme
 
             if (info != 0)
             {
-                LinearAlgebra.KC("ZUNGBR", -info);
+                LinearAlgebra.XERBLA("ZUNGBR", -info);
                 return;
             }
             else if (lquery)
@@ -864,7 +864,7 @@ namespace Extreme
 
             if (info != 0)
             {
-                LinearAlgebra.KC("ZUNML2", -info);
+                LinearAlgebra.XERBLA("ZUNML2", -info);
                 return;
             }
 
@@ -1060,14 +1060,14 @@ namespace Extreme
             {
                 // Determine the block size. nb may be at most NBMAX, where
                 // NBMAX is used to define the local array T.
-                nb = Math.Min(64, Z(1, "ZUNMLQ", string.Concat(ManagedLapack.KC(side).ToString(), ManagedLapack.KC(trans).ToString()), m, n, k, -1));
+                nb = Math.Min(64, Z(1, "ZUNMLQ", string.Concat(ManagedLapack.ToLapackChar(side).ToString(), ManagedLapack.ToLapackChar(trans).ToString()), m, n, k, -1));
                 lwkopt = Math.Max(1, nw) * nb;
                 work[0] = new DoubleComplex(lwkopt);
             }
 
             if (info != 0)
             {
-                LinearAlgebra.KC("ZUNMLQ", -info);
+                LinearAlgebra.XERBLA("ZUNMLQ", -info);
                 return;
             }
             else if (lquery)
@@ -1092,7 +1092,7 @@ namespace Extreme
                     // Falling back to fewer reflectors per block when work is short; if nb drops
                     // below nbmin the unblocked routine runs instead.
                     nb = workLength / ldwork;
-                    nbmin = Math.Max(2, Z(2, "ZUNMLQ", string.Concat(ManagedLapack.KC(side).ToString(), ManagedLapack.KC(trans).ToString()), m, n, k, -1));
+                    nbmin = Math.Max(2, Z(2, "ZUNMLQ", string.Concat(ManagedLapack.ToLapackChar(side).ToString(), ManagedLapack.ToLapackChar(trans).ToString()), m, n, k, -1));
                 }
             }
 

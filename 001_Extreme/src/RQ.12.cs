@@ -121,7 +121,7 @@ namespace Extreme
             {
                 // On a bad argument the error is reported with the position of the first failing
                 // parameter, and x, scale and cnorm are left as they were on entry.
-                la.KC("DLATRS", -info);
+                la.XERBLA("DLATRS", -info);
                 return;
             }
 
@@ -902,7 +902,7 @@ namespace Extreme
 
                     /* General case */
 
-                    beta = -ManagedLapack.KC(V(alpha, xnorm), alpha);
+                    beta = -ManagedLapack.CopySign(V(alpha, xnorm), alpha);
                     safmin = O('S') / O('E');
                     knt = 0;
                     cond = !(Math.Abs(beta) < safmin);
@@ -923,7 +923,7 @@ namespace Extreme
                             cond = !(Math.Abs(beta) < safmin);
                         } while (!cond);
                         xnorm = la.TwoNorm(n - 1, x);
-                        beta = -ManagedLapack.KC(V(alpha, xnorm), alpha);
+                        beta = -ManagedLapack.CopySign(V(alpha, xnorm), alpha);
                     }
                     // tau lies in [1,2]. The reflector vector is (1, x/(alpha-beta)), and its
                     // leading 1 is implied and not stored.

@@ -56,7 +56,7 @@ namespace Extreme
             // a and scale as they were and ilo and ihi at zero.
             if (info != 0)
             {
-                ops.KC("DGEBAL", -info);
+                ops.XERBLA("DGEBAL", -info);
 
                 return;
             }
@@ -271,7 +271,7 @@ namespace Extreme
                         if (O(c + f + ca + r + g + ra))
                         {
                             info = -3;
-                            ops.KC("DGEBAL", -info);
+                            ops.XERBLA("DGEBAL", -info);
 
                             return;
                         }
@@ -361,7 +361,7 @@ namespace Extreme
 
             if (info != 0)
             {
-                CoreImplementations.LinearAlgebra.KC("DGEHD2", -info);
+                CoreImplementations.LinearAlgebra.XERBLA("DGEHD2", -info);
 
                 return;
             }
@@ -445,7 +445,7 @@ namespace Extreme
 
             if (info != 0)
             {
-                ops.KC("DGEHRD", -info);
+                ops.XERBLA("DGEHRD", -info);
 
                 return;
             }
@@ -679,7 +679,7 @@ namespace Extreme
 
             if (info != 0)
             {
-                ops.KC("DGEEV ", -info);
+                ops.XERBLA("DGEEV ", -info);
 
                 return;
             }
@@ -914,7 +914,7 @@ namespace Extreme
 
             if (info != 0)
             {
-                CoreImplementations.LinearAlgebra.KC("DGEQR2", -info);
+                CoreImplementations.LinearAlgebra.XERBLA("DGEQR2", -info);
 
                 return;
             }
@@ -985,7 +985,7 @@ namespace Extreme
 
             if (info != 0)
             {
-                CoreImplementations.LinearAlgebra.KC("DGEQRF", -info);
+                CoreImplementations.LinearAlgebra.XERBLA("DGEQRF", -info);
 
                 return;
             }

@@ -66,7 +66,7 @@ namespace Extreme {
                 }
             }
             if (info != 0) {
-                la.KC("DGEQP3", -info);
+                la.XERBLA("DGEQP3", -info);
                 return;
             } else if (lquery) {
                 return;
@@ -227,7 +227,7 @@ namespace Extreme {
                 info = -4;
             }
             if (info < 0) {
-                Extreme.Mathematics.CoreImplementations.LinearAlgebra.KC("DGEBD2", -info);
+                Extreme.Mathematics.CoreImplementations.LinearAlgebra.XERBLA("DGEBD2", -info);
                 return;
             }
             //*
@@ -387,7 +387,7 @@ namespace Extreme {
             else if (lda < System.Math.Max(1, m)) info = -4;
             else if (lwork < System.Math.Max(1, System.Math.Max(m, n)) && !lquery) info = -10;
             if (info < 0) {
-                la.KC("DGEBRD", -info);
+                la.XERBLA("DGEBRD", -info);
                 return;
             } else if (lquery) return;
             minmn = System.Math.Min(m, n);
@@ -513,7 +513,7 @@ namespace Extreme {
                 info = -4;
             }
             if (info != 0) {
-                Extreme.Mathematics.CoreImplementations.LinearAlgebra.KC("DGELQ2", -info);
+                Extreme.Mathematics.CoreImplementations.LinearAlgebra.XERBLA("DGELQ2", -info);
                 return;
             }
             k = System.Math.Min(m, n);
@@ -575,7 +575,7 @@ namespace Extreme {
             else if (lda < System.Math.Max(1, m)) info = -4;
             else if (lwork < System.Math.Max(1, m) && !lquery) info = -7;
             if (info != 0) {
-                Extreme.Mathematics.CoreImplementations.LinearAlgebra.KC("DGELQF", -info);
+                Extreme.Mathematics.CoreImplementations.LinearAlgebra.XERBLA("DGELQF", -info);
                 return;
             } else if (lquery) return;
             k = System.Math.Min(m, n);

@@ -47,7 +47,7 @@ namespace Extreme
 
 			if (info != 0)
 			{
-				linearAlgebra.KC("DSYTRI", -info);
+				linearAlgebra.XERBLA("DSYTRI", -info);
 				return;
 			}
 			if (n == 0)
@@ -265,7 +265,7 @@ namespace Extreme
 
 			if (info != 0)
 			{
-				CoreImplementations.LinearAlgebra.KC("DSYCON", -info);
+				CoreImplementations.LinearAlgebra.XERBLA("DSYCON", -info);
 				return;
 			}
 
@@ -348,7 +348,7 @@ namespace Extreme
 
 			if (info != 0)
 			{
-				linearAlgebra.KC("DSYTD2", -info);
+				linearAlgebra.XERBLA("DSYTD2", -info);
 				return;
 			}
 
@@ -459,14 +459,14 @@ namespace Extreme
 
 			if (info == 0)
 			{
-				nb = Z(1, "DSYTRD", ManagedLapack.KC(uplo).ToString(), n, -1, -1, -1);
+				nb = Z(1, "DSYTRD", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1);
 				lwkopt = n * nb;
 				work[0] = lwkopt;
 			}
 
 			if (info != 0)
 			{
-				linearAlgebra.KC("DSYTRD", -info);
+				linearAlgebra.XERBLA("DSYTRD", -info);
 				return;
 			}
 			else if (lquery)
@@ -482,7 +482,7 @@ namespace Extreme
 			iws = 1;
 			if (nb > 1 && nb < n)
 			{
-				nx = Math.Max(nb, Z(3, "DSYTRD", ManagedLapack.KC(uplo).ToString(), n, -1, -1, -1));
+				nx = Math.Max(nb, Z(3, "DSYTRD", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1));
 				if (nx < n)
 				{
 					ldwork = n;
@@ -493,7 +493,7 @@ namespace Extreme
 						// is dropped altogether if that falls below the minimum block size.
 						// Example: n=100 and lwork=1000 give nb=10.
 						nb = Math.Max(lwork / ldwork, 1);
-						nbmin = Z(2, "DSYTRD", ManagedLapack.KC(uplo).ToString(), n, -1, -1, -1);
+						nbmin = Z(2, "DSYTRD", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1);
 						if (nb < nbmin)
 							nx = n;
 					}
@@ -617,7 +617,7 @@ namespace Extreme
 						lwmin = 2 * n + 1;
 					}
 
-					lopt = Math.Max(lwmin, 2 * n + Z(1, "DSYTRD", ManagedLapack.KC(uplo).ToString(), n, -1, -1, -1));
+					lopt = Math.Max(lwmin, 2 * n + Z(1, "DSYTRD", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1));
 					liopt = liwmin;
 				}
 				work[0] = lopt;
@@ -630,7 +630,7 @@ namespace Extreme
 
 			if (info != 0)
 			{
-				CoreImplementations.LinearAlgebra.KC("DSYEVD", -info);
+				CoreImplementations.LinearAlgebra.XERBLA("DSYEVD", -info);
 				return;
 			}
 			if (lquery)
@@ -677,7 +677,7 @@ namespace Extreme
 			}
 			if (iscale == 1)
 			{
-				O(ManagedLapack.KC(uplo), 0, 0, 1, sigma, n, n, a, out info);
+				O(ManagedLapack.ToLapackChar(uplo), 0, 0, 1, sigma, n, n, a, out info);
 			}
 			// work layout: e at 0, tau at n, and the eigenvector block at 2n with size n*n.
 			// Scratch follows from 2n+n*n.

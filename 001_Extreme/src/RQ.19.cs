@@ -118,7 +118,7 @@ namespace Extreme
 		  if (mm < m) info = -11;
 		}
 		if (info != 0) {
-		  lapack.KC("DTREVC", -info);
+		  lapack.XERBLA("DTREVC", -info);
 		  return;
 		}
 		// An empty matrix needs no work once the arguments have passed the checks.

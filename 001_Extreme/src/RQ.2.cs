@@ -249,7 +249,7 @@ namespace Extreme
       {
         // The next list link is read before exactNorms is overwritten by the recomputed norm
         // below.
-        temp = Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(exactNorms[lastNormUpdate]);
+        temp = Mathematics.LinearAlgebra.Implementation.ManagedLapack.RoundToInt32(exactNorms[lastNormUpdate]);
         // These norms are recomputed directly from the now fully updated rows below the factored
         // block.
         partialNorms[lastNormUpdate] = linearAlgebra.TwoNorm(rows - row - 1, a.ColumnFrom(row + 1, lastNormUpdate));

@@ -76,7 +76,7 @@ namespace Extreme
             }
             if ((info != 0))
             {
-                s.KC("ZLAUU2", -info);
+                s.XERBLA("ZLAUU2", -info);
                 return;
             }
 
@@ -226,7 +226,7 @@ namespace Extreme
             }
             if ((info != 0))
             {
-                s.KC("ZLAUUM", -info);
+                s.XERBLA("ZLAUUM", -info);
                 return;
             }
 
@@ -235,7 +235,7 @@ namespace Extreme
                 return;
 
             // Determine the block size for this environment.
-            nb = Z(1, "ZLAUUM", ManagedLapack.KC(uplo).ToString(), n, -1, -1, -1);
+            nb = Z(1, "ZLAUUM", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1);
 
             // Blocking gains nothing when the block is one column or covers the whole matrix, so
             // the Level 2 routine handles it.

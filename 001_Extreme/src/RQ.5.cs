@@ -66,7 +66,7 @@ namespace Extreme
             }
             if (info != 0)
             {
-                la.KC("ZLAED0", -info);
+                la.XERBLA("ZLAED0", -info);
                 return;
             }
             if (n == 0)
@@ -313,7 +313,7 @@ namespace Extreme
             if (info != 0)
             {
                 // After reporting the error, nothing is applied to the matrix.
-                CoreImplementations.LinearAlgebra.KC("ZLASR ", info);
+                CoreImplementations.LinearAlgebra.XERBLA("ZLASR ", info);
             }
             else
             {

@@ -53,7 +53,7 @@ namespace Extreme
 					if(!(lda >= System.Math.Max(1, n)))
 						info = -4;
 			if(!(info == 0))
-				linearAlgebra.KC("ZHETF2", -info);
+				linearAlgebra.XERBLA("ZHETF2", -info);
 			else
 			{
 				// Growth-bounding pivot threshold, about 0.6404: (1 + 4.1231) / 8. A diagonal
@@ -365,7 +365,7 @@ namespace Extreme
 							info = -7;
 			if(info == 0)
 			{
-				nb = Z(1, "ZHETRF", ManagedLapack.KC(uplo).ToString(), n, -1, -1, -1);
+				nb = Z(1, "ZHETRF", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1);
 				// Optimal workspace is n * nb. For example, n = 1000 with nb = 64 gives 64000
 				// elements.
 				lwkopt = n * nb;
@@ -373,7 +373,7 @@ namespace Extreme
 			}
 			if(!(info == 0))
 			{
-				CoreImplementations.LinearAlgebra.KC("ZHETRF", -info);
+				CoreImplementations.LinearAlgebra.XERBLA("ZHETRF", -info);
 			}
 			else
 				if(!lquery)
@@ -389,7 +389,7 @@ namespace Extreme
 						if(!(lwork >= iws))
 						{
 							nb = System.Math.Max(lwork / ldwork, 1);
-							nbmin = System.Math.Max(2, Z(2, "ZHETRF", ManagedLapack.KC(uplo).ToString(), n, -1, -1, -1));
+							nbmin = System.Math.Max(2, Z(2, "ZHETRF", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1));
 						}
 					}
 					else
@@ -482,7 +482,7 @@ namespace Extreme
 								info = -8;
 			if(!(info == 0))
 			{
-				linearAlgebra.KC("ZHETRS", -info);
+				linearAlgebra.XERBLA("ZHETRS", -info);
 			}
 			else
 			{

@@ -56,9 +56,9 @@ namespace Extreme
             condition = info == 0;
             if (!(condition))
             {
-                // Argument errors are reported through KC with the positive argument number, and
+                // Argument errors are reported through XERBLA with the positive argument number, and
                 // nothing is computed.
-                lapack.KC("ZHETRI", -info);
+                lapack.XERBLA("ZHETRI", -info);
             }
             else
             {
@@ -314,7 +314,7 @@ namespace Extreme
             condition = info == 0;
             if (!(condition))
             {
-                Extreme.Mathematics.CoreImplementations.LinearAlgebra.KC("ZHECON", -info);
+                Extreme.Mathematics.CoreImplementations.LinearAlgebra.XERBLA("ZHECON", -info);
             }
             else
             {
@@ -420,7 +420,7 @@ namespace Extreme
             condition = info == 0;
             if (!(condition))
             {
-                lapack.KC("ZHETD2", -info);
+                lapack.XERBLA("ZHETD2", -info);
             }
             else
             {
@@ -553,14 +553,14 @@ namespace Extreme
             condition = !(info == 0);
             if (!(condition))
             {
-                blockSize = Z(1, "ZHETRD", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(triangle).ToString(), n, -1, -1, -1);
+                blockSize = Z(1, "ZHETRD", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(triangle).ToString(), n, -1, -1, -1);
                 optimalWork = n * blockSize;
                 work[0] = new Extreme.Mathematics.DoubleComplex(optimalWork);
             }
             condition = info == 0;
             if (!(condition))
             {
-                lapack.KC("ZHETRD", -info);
+                lapack.XERBLA("ZHETRD", -info);
             }
             else
             {
@@ -587,7 +587,7 @@ namespace Extreme
                     {
                         // Blocking is used only when n exceeds the crossover returned by Z(3,
                         // ...), and never below the block size.
-                        crossover = System.Math.Max(blockSize, Z(3, "ZHETRD", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(triangle).ToString(), n, -1, -1, -1));
+                        crossover = System.Math.Max(blockSize, Z(3, "ZHETRD", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(triangle).ToString(), n, -1, -1, -1));
                         condition = crossover < n;
                         if (!(condition))
                         {
@@ -605,7 +605,7 @@ namespace Extreme
                                 // If that falls below the minimum from Z(2, ...), crossover = n
                                 // turns blocking off.
                                 blockSize = System.Math.Max(workLength / ldwork, 1);
-                                minBlockSize = Z(2, "ZHETRD", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(triangle).ToString(), n, -1, -1, -1);
+                                minBlockSize = Z(2, "ZHETRD", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(triangle).ToString(), n, -1, -1, -1);
                                 condition = blockSize >= minBlockSize;
                                 if (!(condition))
                                 {

@@ -90,7 +90,7 @@ namespace Extreme
                     }
                     // The optimal size adds order to the tridiagonal reduction's preferred block
                     // workspace, but is never below the minimum.
-                    optimalWork = Math.Max(minWork, order + Z(1, "ZHETRD", ManagedLapack.KC(uplo).ToString(), order,
+                    optimalWork = Math.Max(minWork, order + Z(1, "ZHETRD", ManagedLapack.ToLapackChar(uplo).ToString(), order,
                         -1, -1, -1));
                     optimalRealWork = minRealWork;
                     optimalIntegerWork = minIntegerWork;
@@ -109,7 +109,7 @@ namespace Extreme
             }
             if (info != 0)
             {
-                CoreImplementations.LinearAlgebra.KC("ZHEEVD", -info);
+                CoreImplementations.LinearAlgebra.XERBLA("ZHEEVD", -info);
                 return;
             }
             else
@@ -151,7 +151,7 @@ namespace Extreme
                 }
             if (scaled == 1)
             {
-                RQ.O(ManagedLapack.KC(uplo),
+                RQ.O(ManagedLapack.ToLapackChar(uplo),
                     0, 0, 1.0, sigma, order,
                     order, matrix, out info);
             }
@@ -273,7 +273,7 @@ namespace Extreme
                             }
             if (info != 0)
             {
-                CoreImplementations.LinearAlgebra.KC("ZPBCON", -info);
+                CoreImplementations.LinearAlgebra.XERBLA("ZPBCON", -info);
                 return;
             }
             //
@@ -400,7 +400,7 @@ namespace Extreme
                         }
             if (info != 0)
             {
-                operations.KC("ZPBTF2", -info);
+                operations.XERBLA("ZPBTF2", -info);
                 return;
             }
             //
@@ -518,7 +518,7 @@ namespace Extreme
                         }
             if (info != 0)
             {
-                operations.KC("ZPBTRF", -info);
+                operations.XERBLA("ZPBTRF", -info);
                 return;
             }
             //
@@ -529,7 +529,7 @@ namespace Extreme
             //
             //     Determine the block size for this environment.
             //
-            blockSize = Z(1, "ZPBTRF", ManagedLapack.KC(uplo).ToString(), order, bandwidth, -1, -1);
+            blockSize = Z(1, "ZPBTRF", ManagedLapack.ToLapackChar(uplo).ToString(), order, bandwidth, -1, -1);
             // The workspace is a fixed 33x32 array, so the block size is capped at 32.
             blockSize = Math.Min(blockSize, 32);
             // Blocking pays off only when a block fits inside the band. Otherwise, and when no
@@ -816,7 +816,7 @@ namespace Extreme
                                 }
             if (info != 0)
             {
-                operations.KC("ZPBTRS", -info);
+                operations.XERBLA("ZPBTRS", -info);
                 return;
             }
             //
@@ -904,7 +904,7 @@ namespace Extreme
                     }
             if (info != 0)
             {
-                operations.KC("ZPOTF2", -info);
+                operations.XERBLA("ZPOTF2", -info);
                 return;
             }
             //

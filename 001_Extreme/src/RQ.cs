@@ -113,19 +113,19 @@ namespace Extreme
                     info = 0;
                     if (wantT)
                     {
-                        jbcmpz = ManagedLapack.KC(jbcmpz, 0, 'S');
+                        jbcmpz = ManagedLapack.ReplaceCharacter(jbcmpz, 0, 'S');
                     }
                     else
                     {
-                        jbcmpz = ManagedLapack.KC(jbcmpz, 0, 'E');
+                        jbcmpz = ManagedLapack.ReplaceCharacter(jbcmpz, 0, 'E');
                     }
                     if (wantZ)
                     {
-                        jbcmpz = ManagedLapack.KC(jbcmpz, 1, 'V');
+                        jbcmpz = ManagedLapack.ReplaceCharacter(jbcmpz, 1, 'V');
                     }
                     else
                     {
-                        jbcmpz = ManagedLapack.KC(jbcmpz, 1, 'N');
+                        jbcmpz = ManagedLapack.ReplaceCharacter(jbcmpz, 1, 'N');
                     }
 
                     // ==== NWR: Recommended deflation window size ====

@@ -104,7 +104,7 @@ namespace Extreme
                     {
                         // The error hook receives the positive argument position, so -r is passed;
                         // r stays negative for the caller.
-                        ops.KC("DBDSDC", -r);
+                        ops.XERBLA("DBDSDC", -r);
                     }
                     else
                         do
@@ -119,7 +119,7 @@ namespace Extreme
                             do
                             {
                                 // A 1-by-1 matrix only needs its sign moved into the singular
-                                // vector. KC(1, e[0]) carries the sign of e[0], so U or the
+                                // vector. CopySign(1, e[0]) carries the sign of e[0], so U or the
                                 // compact U entry becomes +1 or -1 and the value becomes |e[0]|.
                                 if (c == 1)
                                 {
@@ -127,7 +127,7 @@ namespace Extreme
                                     {
                                         if (compq == 1)
                                         {
-                                            m[0] = Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(1, e[0]);
+                                            m[0] = Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.CopySign(1, e[0]);
                                             // In compact form the VT entry sits smallSize*c
                                             // entries past the U entry, matching the layout used
                                             // for the n > 1 case.
@@ -138,7 +138,7 @@ namespace Extreme
                                             {
                                                 if (compq == 2)
                                                 {
-                                                    i[0, 0] = Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(1, e[0]);
+                                                    i[0, 0] = Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.CopySign(1, e[0]);
                                                     k[0, 0] = 1;
                                                 }
                                             } while (false);
@@ -340,7 +340,7 @@ namespace Extreme
                                                             // nonsingular at a cost below rounding level.
                                                             for (index = 0; index <= c - 1; index++)
                                                             {
-                                                                if (System.Math.Abs(e[index]) < eps) e[index] = Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(eps, e[index]);
+                                                                if (System.Math.Abs(e[index]) < eps) e[index] = Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.CopySign(eps, e[index]);
                                                             }
                                                             start = 0;
                                                             sqre = 0;
@@ -380,7 +380,7 @@ namespace Extreme
                                                                                     {
                                                                                         if (compq == 2)
                                                                                         {
-                                                                                            i[c - 1, c - 1] = Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(1, e[c - 1]);
+                                                                                            i[c - 1, c - 1] = Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.CopySign(1, e[c - 1]);
                                                                                             k[c - 1, c - 1] = 1;
                                                                                         }
                                                                                         else
@@ -388,7 +388,7 @@ namespace Extreme
                                                                                             {
                                                                                                 if (compq == 1)
                                                                                                 {
-                                                                                                    m[c + ((qStart - 1) * c) - 1] = Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.KC(1, e[c - 1]);
+                                                                                                    m[c + ((qStart - 1) * c) - 1] = Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.CopySign(1, e[c - 1]);
                                                                                                     m[(c + ((smallSize + qStart - 1) * c)) - 1] = 1;
                                                                                                 }
                                                                                             } while (false);
@@ -575,7 +575,7 @@ namespace Extreme
             {
                 if (m != 0)
                 {
-                    Extreme.Mathematics.CoreImplementations.LinearAlgebra.KC("DGECON", -m);
+                    Extreme.Mathematics.CoreImplementations.LinearAlgebra.XERBLA("DGECON", -m);
                 }
                 else
                     do
@@ -744,7 +744,7 @@ namespace Extreme
             else if (ldA < System.Math.Max(1, a)) f = -4;
             if (f != 0)
             {
-                ops.KC("DGETF2", -f);
+                ops.XERBLA("DGETF2", -f);
             }
             else
             {
@@ -843,7 +843,7 @@ namespace Extreme
             {
                 if (f != 0)
                 {
-                    ops.KC("DGETRF", -f);
+                    ops.XERBLA("DGETRF", -f);
                 }
                 else
                     do
@@ -968,7 +968,7 @@ namespace Extreme
             {
                 if (k != 0)
                 {
-                    ops.KC("DGETRS", -k);
+                    ops.XERBLA("DGETRS", -k);
                 }
                 else
                     do
@@ -1048,7 +1048,7 @@ namespace Extreme
             {
                 if (i != 0)
                 {
-                    ops.KC("DGETRI", -i);
+                    ops.XERBLA("DGETRI", -i);
                 }
                 else
                     do
@@ -1229,7 +1229,7 @@ namespace Extreme
             {
                 if (n != 0)
                 {
-                    ops.KC("DGEBAK", -n);
+                    ops.XERBLA("DGEBAK", -n);
                 }
                 else
                     do

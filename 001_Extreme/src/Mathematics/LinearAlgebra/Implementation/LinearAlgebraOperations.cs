@@ -115,7 +115,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
         }
       }
       if (info != 0) { 
-        ManagedLapack.KC("ZHERK ", info);
+        ManagedLapack.ThrowLapackError("ZHERK ", info);
       } else { 
         // Return early when C would come out unchanged: it is empty, or the product term vanishes
         // (alpha zero or k zero) and beta is one. When k is zero and beta is not one, the method
@@ -377,7 +377,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
         }
       }
       if (info != 0) { 
-        ManagedLapack.KC("ZHER2K", info);
+        ManagedLapack.ThrowLapackError("ZHER2K", info);
       } else { 
         // Return early when C is unchanged: it is empty, or alpha is the complex zero or k is zero
         // while beta is one.

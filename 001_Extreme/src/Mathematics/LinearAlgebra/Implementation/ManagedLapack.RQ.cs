@@ -286,7 +286,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
             if (info != 0) {
                 // The error is reported with the positive position of the offending argument, and
                 // the routine returns with x and scale unchanged except for scale = 0.
-                LinearAlgebra.KC("ZLATRS", -info);
+                LinearAlgebra.XERBLA("ZLATRS", -info);
                 return;
             }
 
@@ -1170,7 +1170,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 
             //     General case
 
-            beta = -ManagedLapack.KC(AB(alphr, alphi, xnorm), alphr);
+            beta = -ManagedLapack.CopySign(AB(alphr, alphi, xnorm), alphr);
             safmin = O('S') / O('E');
             rsafmn = 1d / safmin;
 
@@ -1193,7 +1193,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                 // over, which restores their accuracy.
                 xnorm = LinearAlgebra.TwoNorm(n - 1, x);
                 alpha = new DoubleComplex(alphr, alphi);
-                beta = -ManagedLapack.KC(AB(alphr, alphi, xnorm), alphr);
+                beta = -ManagedLapack.CopySign(AB(alphr, alphi, xnorm), alphr);
             }
             // tau = (beta - alpha) / beta taken componentwise. With beta = -5, alphr = 3 and alphi
             // = 0, tau = 1.6 + 0i.

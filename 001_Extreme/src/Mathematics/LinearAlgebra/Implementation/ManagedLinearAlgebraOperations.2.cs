@@ -648,7 +648,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 			DoubleComplex beta, Array2D<DoubleComplex> c
 		) {
 			// Managed complex symmetric matrix-matrix product (plain transpose, no conjugation).
-			// It checks arguments in the style of ZSYMM, reports the first bad one through KC with
+			// It checks arguments in the style of ZSYMM, reports the first bad one through XERBLA with
 			// its position number and returns without touching c.
 			DoubleComplex temp1 = DoubleComplex.Zero;
 			DoubleComplex temp2 = DoubleComplex.Zero;
@@ -686,7 +686,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 			}
 			// A nonzero info means nothing was computed; c keeps its old contents.
 			if (info != 0) {
-				KC("ZSYMM ", info);
+				XERBLA("ZSYMM ", info);
 				return;
 			}
 
@@ -874,10 +874,10 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 			} else if (ldc < Math.Max(1, n)) {
 				info = 10;
 			}
-			// An argument error is reported through KC with the failing position, and c is not
+			// An argument error is reported through XERBLA with the failing position, and c is not
 			// modified.
 			if (info != 0) {
-				KC("ZSYRK ", info);
+				XERBLA("ZSYRK ", info);
 				return;
 			}
 

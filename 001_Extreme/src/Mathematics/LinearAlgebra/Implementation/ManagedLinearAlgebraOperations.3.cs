@@ -80,8 +80,8 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             }
             if (info != 0)
             {
-                // On a bad argument the method returns after KC is called, without touching C.
-                this.KC("ZSYR2K", info);
+                // On a bad argument the method returns after XERBLA is called, without touching C.
+                this.XERBLA("ZSYR2K", info);
                 return;
             }
             // Quick return if possible.

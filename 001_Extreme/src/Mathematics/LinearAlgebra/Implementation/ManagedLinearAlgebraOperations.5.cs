@@ -94,7 +94,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             }
             if (info != 0)
             {
-                this.KC("ZGBMV ", info);
+                this.XERBLA("ZGBMV ", info);
             } else {
                 //
                 //     Quick return if possible.
@@ -384,7 +384,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             }
             if (info != 0)
             {
-                this.KC("ZTBMV ", info);
+                this.XERBLA("ZTBMV ", info);
             } else {
                 //
                 //        Quick return if possible.

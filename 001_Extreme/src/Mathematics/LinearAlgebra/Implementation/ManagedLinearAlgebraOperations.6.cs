@@ -152,7 +152,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
 			// On any argument error nothing in c is written.
 			if (info != 0)
 			{
-				KC("ZGEMM ", info);
+				XERBLA("ZGEMM ", info);
 				return;
 			}
 
@@ -482,7 +482,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
 
 			if (info != 0)
 			{
-				KC("ZTBSV ", info);
+				XERBLA("ZTBSV ", info);
 				return;
 			}
 

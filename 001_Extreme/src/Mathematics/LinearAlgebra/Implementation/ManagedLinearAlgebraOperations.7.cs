@@ -84,7 +84,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             if (ka != 0)
             {
                 // On a bad argument the routine returns without touching C.
-                ManagedLapack.KC("ZHEMM ", ka);
+                ManagedLapack.ThrowLapackError("ZHEMM ", ka);
                 return;
             }
 
@@ -334,7 +334,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             if (ka != 0)
             {
                 // On a bad argument, B is left unchanged.
-                KC("ZTRMM ", ka);
+                XERBLA("ZTRMM ", ka);
                 return;
             }
 
@@ -668,7 +668,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             if (ka != 0)
             {
                 // On a bad argument, B is left unchanged.
-                KC("ZTRSM ", ka);
+                XERBLA("ZTRSM ", ka);
                 return;
             }
 

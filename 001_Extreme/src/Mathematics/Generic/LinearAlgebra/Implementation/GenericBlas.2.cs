@@ -84,7 +84,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
       }
       if ((info != 0))
       {
-        this.KC("ZSYRK ", info);
+        this.XERBLA("ZSYRK ", info);
       }
       else if (((n == 0) ||
                 (((Equals(alpha, zero) ||
@@ -314,7 +314,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
       }
       if ((info != 0))
       {
-        this.KC("ZTBMV ", info);
+        this.XERBLA("ZTBMV ", info);
         return;
       }
       else if ((n == 0))

@@ -65,7 +65,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
             // method returns with x unchanged.
             if (info != 0)
             {
-                KC("ZTRMV ", info);
+                XERBLA("ZTRMV ", info);
                 return;
             }
 
@@ -429,7 +429,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
             // left unchanged on any reported error.
             if (info != 0)
             {
-                KC("ZTRSM ", info);
+                XERBLA("ZTRSM ", info);
                 return;
             }
 

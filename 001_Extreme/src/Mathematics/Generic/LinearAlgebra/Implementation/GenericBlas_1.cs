@@ -158,10 +158,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
             else if ((a.LeadingDimension < k + 1))
                 info = 7;
             else if ((INCX == 0)) info = 9;
-            // On invalid arguments the error goes to KC and x is left unchanged.
+            // On invalid arguments the error goes to XERBLA and x is left unchanged.
             if ((info != 0))
             {
-                KC("ZTBSV ", info);
+                XERBLA("ZTBSV ", info);
                 return;
             }
             //*
@@ -554,11 +554,11 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                 info = 4;
             else if ((INCX == 0))
                 info = 7;
-            // On an invalid argument the error goes to KC and x is left unchanged. info follows
+            // On an invalid argument the error goes to XERBLA and x is left unchanged. info follows
             // the BLAS argument positions, so a zero stride reports 7.
             if ((info != 0))
             {
-                KC("ZTPMV ", info);
+                XERBLA("ZTPMV ", info);
                 return;
             }
             //*
