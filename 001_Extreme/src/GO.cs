@@ -10,7 +10,7 @@ namespace Extreme
     /// Chooses managed decomposition classes for complex matrices; each override only wraps the
     /// argument in a decomposition object, and the work is left to that object.
     /// </summary>
-    internal class GO<A> : FO<Complex<A>>
+    internal class GO<A> : DecompositionFactory<Complex<A>>
     {
         /// <summary>
         /// Computes the LU decomposition using fully managed code.
@@ -19,7 +19,7 @@ namespace Extreme
         /// to be decomposed.</param>
         /// <param name="includeFactors">if true, this method returns the factors.</param>
         /// <returns>An <see cref="LUDecomposition{T}"/> that holds the results of the decomposition.</returns>
-        public override LUDecomposition<Complex<A>> Z(Matrix<Complex<A>> matrix, bool includeFactors)
+        public override LUDecomposition<Complex<A>> CreateLU(Matrix<Complex<A>> matrix, bool includeFactors)
         {
             return new ZM<A>(matrix, includeFactors);
         }
@@ -30,7 +30,7 @@ namespace Extreme
         /// to be decomposed.</param>
         /// <param name="includeFactors">if true, this method returns the factors.</param>
         /// <returns>An <see cref="CholeskyDecomposition{T}"/> that holds the results of the decomposition.</returns>
-        public override CholeskyDecomposition<Complex<A>> AB(Matrix<Complex<A>> matrix, bool includeFactors)
+        public override CholeskyDecomposition<Complex<A>> CreateCholesky(Matrix<Complex<A>> matrix, bool includeFactors)
         {
             // Cholesky here needs Hermitian storage; any other matrix type, even one whose values
             // are Hermitian, is rejected rather than checked or converted.
@@ -51,7 +51,7 @@ namespace Extreme
         /// include the factors in the results.</param>
         /// <returns>An <see cref="IndefiniteDecomposition{T}"/> object holding the results
         /// of the factorization.</returns>
-        public override IndefiniteDecomposition<Complex<A>> CB(Matrix<Complex<A>> matrix, bool includeFactors)
+        public override IndefiniteDecomposition<Complex<A>> CreateHermitianIndefinite(Matrix<Complex<A>> matrix, bool includeFactors)
         {
             return new YM<A>(matrix, includeFactors);
         }
@@ -63,7 +63,7 @@ namespace Extreme
         /// to be decomposed.</param>
         /// <param name="includeFactors">if true, this method returns the factors.</param>
         /// <returns>An <see cref="QRDecomposition{T}"/> that holds the results of the decomposition.</returns>
-        public override QRDecomposition<Complex<A>> DB(Matrix<Complex<A>> matrix, bool includeFactors)
+        public override QRDecomposition<Complex<A>> CreateQR(Matrix<Complex<A>> matrix, bool includeFactors)
         {
             // The QR routine works on dense storage, so band, sparse or view inputs are turned
             // into dense form first.
@@ -80,7 +80,7 @@ namespace Extreme
         /// include the factors in the results.</param>
         /// <returns>An <see cref="EigenvalueDecomposition{T}"/> object holding the results
         /// of the factorization.</returns>
-        public override EigenvalueDecomposition<Complex<A>> EB(Matrix<Complex<A>> matrix, bool includeFactors)
+        public override EigenvalueDecomposition<Complex<A>> CreateEigenvalue(Matrix<Complex<A>> matrix, bool includeFactors)
         {
             HermitianMatrix<Complex<A>> hermitian = matrix as HermitianMatrix<Complex<A>>;
             // The storage type picks the routine: a HermitianMatrix takes the Hermitian path, and
@@ -100,7 +100,7 @@ namespace Extreme
         /// factors should be made square.</param>
         /// <returns>A <see cref="SingularValueDecomposition{T}"/> object holding the results of
         /// the factorization.</returns>
-        public override SingularValueDecomposition<Complex<A>> FB(Matrix<Complex<A>>
+        public override SingularValueDecomposition<Complex<A>> CreateSingularValue(Matrix<Complex<A>>
             matrix, SingularValueDecompositionFactors includeFactors, bool squareFactors)
         {
             // The singular value routine, like QR, only receives dense storage.
@@ -114,7 +114,7 @@ namespace Extreme
         /// to be decomposed.</param>
         /// <param name="includeFactors">if true, this method returns the factors.</param>
         /// <returns>An <see cref="LUDecomposition{T}"/> that holds the results of the decomposition.</returns>
-        public override LUDecomposition<Complex<A>> GB(BandMatrix<Complex<A>> matrix, bool includeFactors)
+        public override LUDecomposition<Complex<A>> CreateBandLU(BandMatrix<Complex<A>> matrix, bool includeFactors)
         {
             return new WM<A>(matrix, includeFactors);
         }
@@ -126,7 +126,7 @@ namespace Extreme
         /// to be decomposed.</param>
         /// <param name="includeFactors">if true, this method returns the factors.</param>
         /// <returns>An <see cref="CholeskyDecomposition{T}"/> that holds the results of the decomposition.</returns>
-        public override CholeskyDecomposition<Complex<A>> HB(BandMatrix<Complex<A>> matrix, bool includeFactors)
+        public override CholeskyDecomposition<Complex<A>> CreateBandCholesky(BandMatrix<Complex<A>> matrix, bool includeFactors)
         {
             return new VM<A>(matrix, includeFactors);
         }
@@ -138,7 +138,7 @@ namespace Extreme
         /// to be decomposed.</param>
         /// <param name="includeFactors">if true, this method returns the factors.</param>
         /// <returns>An <see cref="LUDecomposition{T}"/> that holds the results of the decomposition.</returns>
-        public override LUDecomposition<Complex<A>> IB(SparseMatrix<Complex<A>> matrix, bool includeFactors)
+        public override LUDecomposition<Complex<A>> CreateSparseLU(SparseMatrix<Complex<A>> matrix, bool includeFactors)
         {
             // Unlike the dense and band routines, the sparse classes take the full element type
             // Complex<A> as their type argument.
@@ -152,7 +152,7 @@ namespace Extreme
         /// to be decomposed.</param>
         /// <param name="includeFactors">if true, this method returns the factors.</param>
         /// <returns>An <see cref="CholeskyDecomposition{T}"/> that holds the results of the decomposition.</returns>
-        public override CholeskyDecomposition<Complex<A>> JB(SparseCompressedColumnMatrix<Complex<A>> matrix, bool includeFactors)
+        public override CholeskyDecomposition<Complex<A>> CreateSparseCholesky(SparseCompressedColumnMatrix<Complex<A>> matrix, bool includeFactors)
         {
             return new LN<Complex<A>>(matrix, includeFactors);
         }
@@ -164,7 +164,7 @@ namespace Extreme
         /// <param name="matrix">The <see cref="TriangularMatrix{T}"/> that
         /// contains the lower or upper triangular part of the matrix.</param>
         /// <param name="trivial">A <see cref="bool"/> value passed on to the solver.</param>
-        public override DO<Complex<A>> KB(TriangularMatrix<Complex<A>> matrix, bool trivial)
+        public override TriangularDecomposition<Complex<A>> CreateTriangular(TriangularMatrix<Complex<A>> matrix, bool trivial)
         {
             // The trivial flag is handed to the solver unchanged; its meaning is defined by the
             // solver.

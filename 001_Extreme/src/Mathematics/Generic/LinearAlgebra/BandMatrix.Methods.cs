@@ -1398,7 +1398,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// <inheritdoc />
 		public override LUDecomposition<T> GetLUDecomposition(bool overwriteMatrix)
 		{
-			return DefaultProvider<T>.Instance.CreateLUDecomposition(this, overwriteMatrix);
+			return DecompositionFactory<T>.Instance.CreateBandLU(this, overwriteMatrix);
 		}
 
 		/// <inheritdoc />
@@ -1411,7 +1411,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			// is first converted to symmetric storage taken from its upper triangle.
 			if (Structure != MatrixStructure.Symmetric)
 				source = ExtractSymmetric(this, storage.UpperBandwidth, MatrixTriangle.Upper);
-			return DefaultProvider<T>.Instance.CreateCholeskyDecomposition(
+			return DecompositionFactory<T>.Instance.CreateBandCholesky(
 				source, overwriteMatrix);
 		}
 

@@ -1436,7 +1436,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </summary>
         public override CholeskyDecomposition<T> GetCholeskyDecomposition(bool overwriteMatrix)
         {
-            return DecompositionFactory<T>.Instance.CreateCholeskyDecomposition(this, overwriteMatrix);
+            return DecompositionFactory<T>.Instance.CreateCholesky(this, overwriteMatrix);
         }
 
         /// <summary>
@@ -1444,12 +1444,12 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </summary>
         public override IndefiniteDecomposition<T> GetHermitianIndefiniteDecomposition(bool overwriteMatrix)
         {
-            return DecompositionFactory<T>.Instance.CreateHermitianIndefiniteDecomposition(this, overwriteMatrix);
+            return DecompositionFactory<T>.Instance.CreateHermitianIndefinite(this, overwriteMatrix);
         }
 
         public override EigenvalueDecomposition<T> GetEigenvalueDecomposition(bool overwriteMatrix)
         {
-            return DecompositionFactory<T>.Instance.CreateEigenvalueDecomposition(this, overwriteMatrix);
+            return DecompositionFactory<T>.Instance.CreateEigenvalue(this, overwriteMatrix);
         }
 
         /// <summary>

@@ -1142,15 +1142,15 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra {
     }
 
     public override CholeskyDecomposition<T> GetCholeskyDecomposition(bool overwriteMatrix) {
-      return DecompositionServices<T>.Instance.CreateCholeskyDecomposition(this, overwriteMatrix);
+      return DecompositionFactory<T>.Instance.CreateCholesky(this, overwriteMatrix);
     }
 
     public override IndefiniteDecomposition<T> GetSymmetricIndefiniteDecomposition(bool overwriteMatrix) {
-      return DecompositionServices<T>.Instance.CreateIndefiniteDecomposition(this, overwriteMatrix);
+      return DecompositionFactory<T>.Instance.CreateSymmetricIndefinite(this, overwriteMatrix);
     }
 
     public override EigenvalueDecomposition<T> GetEigenvalueDecomposition(bool overwriteMatrix) {
-      return DecompositionServices<T>.Instance.CreateEigenvalueDecomposition(this, overwriteMatrix);
+      return DecompositionFactory<T>.Instance.CreateEigenvalue(this, overwriteMatrix);
     }
 
     public override Vector<T> SolveInto(TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result) {
