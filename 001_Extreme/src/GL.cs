@@ -260,7 +260,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         internal void YF()
         {
             if (!(RowCount == ColumnCount)) {
-                throw YU.Z();
+                throw new MatrixNotSquareException();
             }
         }
 

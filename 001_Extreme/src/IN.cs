@@ -136,7 +136,7 @@ namespace Extreme
                 operation &= Operations<A>.adc;
                 if (side == MatrixOperationSide.Left)
                 {
-                    if (matrix.RowCount != O.BaseMatrix.RowCount) throw YU.O("matrix");
+                    if (matrix.RowCount != O.BaseMatrix.RowCount) throw new DimensionMismatchException(DimensionType.Row, "matrix", DimensionType.Row);
                 }
                 else
                 {

@@ -78,7 +78,7 @@ namespace Extreme
                 result = Vector<A>.Create(rightHandSide.Length);
             else
             {
-                if (result.Length != rightHandSide.Length) GY.V("rightHandSide", "result");
+                if (result.Length != rightHandSide.Length) ThrowHelper.ThrowDimensionMismatch("rightHandSide", "result");
             }
             var storage = result.AsDenseVector();
             rightHandSide.CopyTo(storage);
@@ -104,9 +104,9 @@ namespace Extreme
             else
             {
                 if (result.RowCount != rightHandSide.RowCount)
-                    throw YU.O("rightHandSide", "result");
+                    throw new DimensionMismatchException(DimensionType.Row, "rightHandSide", DimensionType.Row, "result");
                 if (result.ColumnCount != rightHandSide.ColumnCount)
-                    throw YU.V("rightHandSide", "result");
+                    throw new DimensionMismatchException(DimensionType.Column, "rightHandSide", DimensionType.Column, "result");
             }
             var storage = result.AsDenseMatrix();
             rightHandSide.CopyTo(storage);

@@ -222,7 +222,7 @@ namespace Extreme
     {
       // Only square matrices have an inverse, so this is checked before any factorization work.
       if(BaseMatrix.RowCount != BaseMatrix.ColumnCount)
-        throw new DimensionMismatchException(Resources.GetString("matrixNotSquare"));
+        throw new DimensionMismatchException(StringResources.GetString("matrixNotSquare"));
 
       DecomposeCore(true);
 

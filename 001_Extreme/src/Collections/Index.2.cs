@@ -91,7 +91,7 @@ namespace Extreme.Collections
         /// <returns>An array containing the index of each value.</returns>
         public Int32[] GetIndexes(IList<T> values)
         {
-            ExceptionHelper.CheckArgumentForNull(values, "values");
+            ArgumentCheck.NotNull(values, "values");
 
             // Don't add new indexes, just look them up.
             Int32[] indexes = new Int32[values.Count];
@@ -122,7 +122,7 @@ namespace Extreme.Collections
         /// <returns>An array containing the index of each value.</returns>
         public Int32[] CreateIndexes(IList<T> values, Boolean ignoreMissing = true)
         {
-            ExceptionHelper.CheckArgumentForNull(values, "values");
+            ArgumentCheck.NotNull(values, "values");
 
             Int32[] indexes = new Int32[values.Count];
             return CreateIndexes(values, ignoreMissing, indexes, 0);
@@ -139,8 +139,8 @@ namespace Extreme.Collections
         /// <returns><paramref name="indexes"/>.</returns>
         public Int32[] CreateIndexes(IList<T> values, Boolean ignoreMissing, Int32[] indexes, Int32 indexesOffset)
         {
-            ExceptionHelper.CheckArgumentForNull(values, "values");
-            ExceptionHelper.CheckArgumentForNull(indexes, "indexes");
+            ArgumentCheck.NotNull(values, "values");
+            ArgumentCheck.NotNull(indexes, "indexes");
 
             // Count is read once, so values must not change size during the loop.
             Int32 count = values.Count;
@@ -318,7 +318,7 @@ namespace Extreme.Collections
         {
             get
             {
-                ExceptionHelper.CheckArgumentForNull(indexes, "indexes");
+                ArgumentCheck.NotNull(indexes, "indexes");
 
                 // Only position 0 exists, so any other requested index is rejected.
                 for (Int32 i = 0; i < indexes.Count; ++i)

@@ -255,7 +255,7 @@ namespace Extreme.Statistics {
             if (filter2 == null)
                 throw new ArgumentNullException("filter2");
             if (filter1.Length != filter2.Length)
-                ThrowHelper.ThrowIncompatibleLengthException("filter1", "filter2");
+                ThrowHelper.ThrowDimensionMismatch("filter1", "filter2");
 
             if (filter1.HasSimpleBounds && filter2.HasSimpleBounds) {
                 // The overlap of two ranges is [max start, min end). If they are disjoint, the
@@ -338,7 +338,7 @@ namespace Extreme.Statistics {
             if (filter2 == null)
                 throw new ArgumentNullException("filter2");
             if (filter1.Length != filter2.Length)
-                ThrowHelper.ThrowIncompatibleLengthException("filter1", "filter2");
+                ThrowHelper.ThrowDimensionMismatch("filter1", "filter2");
 
             if (filter1.HasSimpleBounds && filter2.HasSimpleBounds) {
                 // The two ranges touch or overlap, with filter1 starting first, so one range from

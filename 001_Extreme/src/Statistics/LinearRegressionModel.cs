@@ -849,7 +849,7 @@ namespace Extreme.Statistics
             {
                 // More or fewer than one dependent variable is reported before the cast below.
                 if (DependentVariables == null || DependentVariables.Count != 1)
-                    GY.O();
+                    ThrowHelper.ThrowInvalidOperation();
                 return (NumericalVariable)DependentVariables[0];
             }
             set

@@ -244,7 +244,7 @@ namespace Extreme.Statistics
             for (int i = 1; i < data.Length; ++i)
             {
                 double value = data[i];
-                if (value < 0.0) GY.V(StringResources.GetString("notAllPositiveOrZero"));
+                if (value < 0.0) throw new ArgumentException(StringResources.GetString("notAllPositiveOrZero"));
                 if (value == 0.0) return 0.0;
                 total *= value;
                 while (total < reciprocal)
@@ -291,7 +291,7 @@ namespace Extreme.Statistics
                 return 0.0;
             for (int i = 1; i < data.Length; ++i)
             {
-                if (data[i] < 0) GY.V(StringResources.GetString("notAllPositiveOrZero"));
+                if (data[i] < 0) throw new ArgumentException(StringResources.GetString("notAllPositiveOrZero"));
                 if (data[i] == 0) return 0.0;
                 total *= data[i];
                 while (total < reciprocal)
@@ -335,7 +335,7 @@ namespace Extreme.Statistics
                 return 0.0;
             for (int i = 1; i < data.Length; ++i)
             {
-                if (data[i] < 0.0) GY.V(StringResources.GetString("notAllPositiveOrZero"));
+                if (data[i] < 0.0) throw new ArgumentException(StringResources.GetString("notAllPositiveOrZero"));
                 if (data[i] == 0.0) return 0.0;
                 total *= data[i];
                 while (total < reciprocal)
@@ -1893,10 +1893,10 @@ namespace Extreme.Statistics
         public static DateTime Max(DateTime[] data)
         {
             ArgumentCheck.NotNull(data, "data");
-            // Dates have no "missing" value, so an empty array is reported through GY.O instead of
+            // Dates have no "missing" value, so an empty array is reported through ThrowHelper.ThrowInvalidOperation instead of
             // returning a marker.
             if (data.Length == 0)
-                GY.O();
+                ThrowHelper.ThrowInvalidOperation();
 
             DateTime maximum = data[0];
 
@@ -2038,7 +2038,7 @@ namespace Extreme.Statistics
         {
             ArgumentCheck.NotNull(data, "data");
             if (data.Length == 0)
-                GY.O();
+                ThrowHelper.ThrowInvalidOperation();
 
             DateTime minimum = data[0];
 

@@ -122,13 +122,13 @@ namespace Extreme.Statistics {
             }
             // Interaction SS = cells term - factor1 term - factor2 term + correction, because the
             // correction is subtracted once in each factor SS.
-            SetAnovaModelRow(2, Strings.GetString("cInteraction"), (factor1Count - 1) * (factor2Count - 1), interactionSum - factor1Sum - factor2Sum + correctionTerm);
+            SetAnovaModelRow(2, StringResources.GetString("cInteraction"), (factor1Count - 1) * (factor2Count - 1), interactionSum - factor1Sum - factor2Sum + correctionTerm);
 
             // Error
-            SetAnovaRow(AnovaRowType.Error, Strings.GetString("cWithinGroups"), grandTotal.Count - GetFactor(0).Count * GetFactor(1).Count, grandTotal.SumOfSquares - interactionSum);
+            SetAnovaRow(AnovaRowType.Error, StringResources.GetString("cWithinGroups"), grandTotal.Count - GetFactor(0).Count * GetFactor(1).Count, grandTotal.SumOfSquares - interactionSum);
 
             // Total
-            SetAnovaRow(AnovaRowType.Total, Strings.GetString("cTotal"), grandTotal.Count - 1, grandTotal.SumOfSquares - correctionTerm);
+            SetAnovaRow(AnovaRowType.Total, StringResources.GetString("cTotal"), grandTotal.Count - 1, grandTotal.SumOfSquares - correctionTerm);
         }
 
         /// <summary>

@@ -234,7 +234,7 @@ namespace Extreme.Statistics
 			// A variable may belong to only one collection at a time. Assigning a second one
 			// throws before any state changes.
 			if (variableCollection != null)
-				Throw.InvalidOperation(Res.GetString("varOneCollection"));
+				throw new InvalidOperationException(StringResources.GetString("varOneCollection"));
 			variableCollection = value;
 			// The collection's filter must be assigned while canAddRemove is still true, because
 			// the Filter setter throws otherwise. Swapping this line with the next would make
@@ -286,7 +286,7 @@ namespace Extreme.Statistics
 
 		internal static InvalidOperationException NotInCollectionError()
 		{
-			return new InvalidOperationException(Res.GetString("varNotInCollection"));
+			return new InvalidOperationException(StringResources.GetString("varNotInCollection"));
 		}
 
 		#endregion VariableCollection related methods
@@ -462,7 +462,7 @@ namespace Extreme.Statistics
 					// A data filter is defined over the unfiltered rows, so its length must equal
 					// UnfilteredLength, not the filtered Length.
 					if (value.Length != UnfilteredLength)
-						throw new ArgumentException(Res.GetString("filterSameLength"));
+						throw new ArgumentException(StringResources.GetString("filterSameLength"));
 				}
 
 				// Save data filter
@@ -536,7 +536,7 @@ namespace Extreme.Statistics
 					// Only subclasses that report IsSortable, and so provide a working Compare,
 					// can take an order other than None.
 					if (!IsSortable)
-						Throw.InvalidOperation(Res.GetString("varNotSortable"));
+						throw new InvalidOperationException(StringResources.GetString("varNotSortable"));
 					// Switching directly between Ascending and Descending turns a Sorted state
 					// into ReverseSorted and back. Sort() can then reverse the existing
 					// permutation instead of comparing all values again.
@@ -905,7 +905,7 @@ namespace Extreme.Statistics
 		{
 			// This base version always fails. Subclasses that return true from IsSortable must
 			// override it and order missing values below non-missing ones.
-			Throw.NotSupported();
+			throw new NotSupportedException();
 			return 0;
 		}
 
@@ -1004,7 +1004,7 @@ namespace Extreme.Statistics
 			// Example: copying 5 values starting at index 3 needs an array of at least 8 elements,
 			// so a 7-element array throws.
 			if (index + Length > array.Length)
-				throw new System.ArgumentException(Res.GetString("cpyNoSpace"));
+				throw new System.ArgumentException(StringResources.GetString("cpyNoSpace"));
 			for (int i = 0; i < Length; i++)
 				array.SetValue(GetValue(i), index + i);
 		}

@@ -64,17 +64,17 @@ namespace Extreme.Mathematics.Algorithms
 			switch (statusCode)
 			{
 				case AlgorithmStatus.IterationLimitExceeded:
-					message = ResourceStrings.GetString("codeIterationLimitExceeded"); break;
+					message = StringResources.GetString("codeIterationLimitExceeded"); break;
 				case AlgorithmStatus.EvaluationLimitExceeded:
-					message = ResourceStrings.GetString("codeEvaluationLimitExceeded"); break;
+					message = StringResources.GetString("codeEvaluationLimitExceeded"); break;
 				case AlgorithmStatus.BadFunction:
-					message = ResourceStrings.GetString("codeBadFunction"); break;
+					message = StringResources.GetString("codeBadFunction"); break;
 				case AlgorithmStatus.Divergent:
-					message = ResourceStrings.GetString("codeDivergent"); break;
+					message = StringResources.GetString("codeDivergent"); break;
 				case AlgorithmStatus.RoundOffError:
-					message = ResourceStrings.GetString("codeRoundOffError"); break;
+					message = StringResources.GetString("codeRoundOffError"); break;
 				case AlgorithmStatus.NoResult:
-					message = ResourceStrings.GetString("codeNoResult"); break;
+					message = StringResources.GetString("codeNoResult"); break;
 				default:
 					message = null; break;
 			}

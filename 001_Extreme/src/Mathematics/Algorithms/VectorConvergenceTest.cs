@@ -217,8 +217,7 @@ namespace Extreme.Mathematics.Algorithms
                     this.Error = AnyTest();
                     break;
                 default:
-                    throw ExceptionHelper.CreateArgumentOutOfRangeException(
-                                                       "ConvergenceCriterion");
+                    throw new ArgumentOutOfRangeException("ConvergenceCriterion");
             }
 
             // NaN is checked before infinity and before the tolerance, because a NaN error would

@@ -392,7 +392,7 @@ namespace Extreme.Mathematics.Curves
 
         static InvalidOperationException PropertyNotSet(string propertyName)
         {
-            return new InvalidOperationException(String.Format(CultureInfo.CurrentCulture, ResourceStrings.GetString("fitPropertyNotSet"), propertyName));
+            return new InvalidOperationException(String.Format(CultureInfo.CurrentCulture, StringResources.GetString("fitPropertyNotSet"), propertyName));
         }
 
         /// <summary>

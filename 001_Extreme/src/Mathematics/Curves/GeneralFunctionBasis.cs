@@ -57,7 +57,7 @@ namespace Extreme.Mathematics.Curves
             if (object.ReferenceEquals(values, null))
                 throw new ArgumentNullException("values");
             else if (!(values.Length >= this.Length))
-                throw new DimensionMismatchException(DimensionType.Length, "values", ResourceStrings.GetString("dimensionMismatchNotEnoughElements"));
+                throw new DimensionMismatchException(DimensionType.Length, "values", StringResources.GetString("dimensionMismatchNotEnoughElements"));
 
             for (int i = 0; i < this.Length; i++)
                 values[i] = functions[i](x);
@@ -68,7 +68,7 @@ namespace Extreme.Mathematics.Curves
             if (object.ReferenceEquals(derivatives, null))
                 throw new ArgumentNullException("derivatives");
             else if (!(derivatives.Length >= functions.Length))
-                throw new DimensionMismatchException(DimensionType.Length, "derivatives", ResourceStrings.GetString("dimensionMismatchNotEnoughElements"));
+                throw new DimensionMismatchException(DimensionType.Length, "derivatives", StringResources.GetString("dimensionMismatchNotEnoughElements"));
 
             if (!HasDerivatives)
             {

@@ -56,7 +56,7 @@ namespace Extreme.Mathematics.Curves
         {
             // Equal x coordinates would make the slope a division by zero (a vertical line).
             if (x1 == x2)
-                throw new ArgumentException(ResourceStrings.GetString("lineSamePoints"));
+                throw new ArgumentException(StringResources.GetString("lineSamePoints"));
 
             // The slope is set first because the intercept is derived from it: a = y1 - b·x1.
             Parameters[1] = (y2 - y1) / (x2 - x1);
@@ -76,7 +76,7 @@ namespace Extreme.Mathematics.Curves
             : base(2)
         {
             if (point1.X == point2.X)
-                throw new ArgumentException(ResourceStrings.GetString("lineSamePoints"));
+                throw new ArgumentException(StringResources.GetString("lineSamePoints"));
 
             Parameters[1] = (point2.Y - point1.Y) / (point2.X - point1.X);
             Parameters[0] = point1.Y - Parameters[1] * point1.X;

@@ -167,13 +167,13 @@ namespace Extreme.Mathematics.Curves
         internal static ArgumentException XAscendingException()
         {
             return new ArgumentException (
-                Properties.Resources.piecewiseXAscending);
+                StringResources.GetString("piecewiseXAscending"));
         }
 
         internal static ArgumentException XAscendingException(string argumentName)
         {
             return new ArgumentException(
-                string.Format (Properties.Resources.piecewiseXAscendingNamed, argumentName));
+                string.Format (StringResources.GetString("piecewiseXAscendingNamed"), argumentName));
         }
 
         /// <summary>

@@ -376,8 +376,8 @@ namespace Extreme.Mathematics.Generic
         {
             if (x == null) throw new ArgumentNullException("x");
             if (y == null) throw new ArgumentNullException("y");
-            YU.AB("x", x, "y", y);
-            if (result != null) YU.AB("x", x, "result", result);
+            ThrowHelper.CheckSameDimensions("x", x, "y", y);
+            if (result != null) ThrowHelper.CheckSameDimensions("x", x, "result", result);
 
             if (x.Precedence >= y.Precedence)
                 return x.Atan2AsXCore(y, result);

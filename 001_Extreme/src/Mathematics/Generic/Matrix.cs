@@ -849,9 +849,9 @@ namespace Extreme.Mathematics.Generic
 
             // Check that the product's size matches the size of the recipient.
             if (!(left.RowCount == rowCount))
-                ThrowHelper.RowCountMismatch("left");
+                throw new DimensionMismatchException(DimensionType.Row, "left", DimensionType.Row);
             if (!(left.ColumnCount == columnCount))
-                throw ThrowHelper.ColumnCountMismatch("left");
+                throw new DimensionMismatchException(DimensionType.Column, "left", DimensionType.Column);
 
             // If the left factor has at least the precedence of the right factor, let it compute the product.
             if (leftFactor.Precedence >= rightFactor.Precedence)

@@ -1430,10 +1430,10 @@ namespace Extreme.Mathematics.LinearAlgebra
 			// every other target element keeps its value.
 			if (this.rowCount > matrix.rowCount)
 				throw new DimensionMismatchException(DimensionType.Row, 
-					"matrix", Strings.GetString("dimensionMismatchNotEnoughRows"));
+					"matrix", StringResources.GetString("dimensionMismatchNotEnoughRows"));
 			if (this.columnCount > matrix.columnCount)
 				throw new DimensionMismatchException(DimensionType.Column, 
-					"matrix", Strings.GetString("dimensionMismatchNotEnoughColumns"));
+					"matrix", StringResources.GetString("dimensionMismatchNotEnoughColumns"));
 
 			for (int offdiagonal = -LowerBandwidth; offdiagonal <= UpperBandwidth; offdiagonal++)
 			{
@@ -1588,7 +1588,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 					// Only tall or square triangular matrices are accepted. An exact zero on the
 					// diagonal is reported as singular before the kernel is called.
 					if (this.rowCount < this.columnCount)
-						throw new DimensionMismatchException(Strings.GetString("matrixNotSquareInstance"));
+						throw new DimensionMismatchException(StringResources.GetString("matrixNotSquareInstance"));
 					if (this.GetDiagonal().AbsoluteMin() == 0)
 						throw new Extreme.Mathematics.LinearAlgebra.MatrixSingularException();
 
@@ -1643,10 +1643,10 @@ namespace Extreme.Mathematics.LinearAlgebra
 				throw new ArgumentNullException("rightHandSide");
 
 			if (rowCount != columnCount)
-				throw ThrowHelper.MatrixNotSquare();
+				throw new MatrixNotSquareException();
 
 			if (this.rowCount != rightHandSide.rowCount)
-				throw ThrowHelper.DimensionMismatch("rightHandSide");
+				throw new DimensionMismatchException(DimensionType.Row, "rightHandSide", DimensionType.Row);
 
 			int info = 0;
 
@@ -1708,10 +1708,10 @@ namespace Extreme.Mathematics.LinearAlgebra
 				throw new ArgumentNullException("rightHandSide");
 
 			if (this.rowCount != columnCount)
-				throw ThrowHelper.MatrixNotSquare();
+				throw new MatrixNotSquareException();
 
 			if (this.rowCount != rightHandSide.rowCount)
-				throw ThrowHelper.DimensionMismatch("rightHandSide");
+				throw new DimensionMismatchException(DimensionType.Row, "rightHandSide", DimensionType.Row);
 
 			int info = 0;
 
@@ -1785,7 +1785,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 				case MatrixStructure.UpperTriangular:
 				case MatrixStructure.LowerTriangular:
 					if (this.rowCount < this.columnCount)
-						throw new DimensionMismatchException(Strings.GetString("matrixNotSquareInstance"));
+						throw new DimensionMismatchException(StringResources.GetString("matrixNotSquareInstance"));
 					if (this.GetDiagonal().AbsoluteMin() == 0)
 						throw new Extreme.Mathematics.LinearAlgebra.MatrixSingularException();
 
@@ -1824,7 +1824,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 		public override double GetDeterminant()
 		{
 			if (rowCount != columnCount)
-				throw ThrowHelper.MatrixNotSquare();
+				throw new MatrixNotSquareException();
 
 			switch (structure)
 			{
@@ -1868,7 +1868,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 		public override Matrix GetInverse(bool overwrite)
 		{
 			if (rowCount != columnCount)
-				throw ThrowHelper.MatrixNotSquare();
+				throw new MatrixNotSquareException();
 
 			switch (structure)
 			{

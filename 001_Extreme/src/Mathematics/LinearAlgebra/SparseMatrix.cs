@@ -272,7 +272,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 
             // Every MatrixStructure case returns above, so this is reached only for a value
             // outside those cases; the NaN return exists only to satisfy the compiler.
-            ThrowHelper.ThrowUnreachableCodeException();
+            ThrowHelper.ThrowInvalidOperation();
             return Double.NaN;
         }
 
@@ -454,9 +454,9 @@ namespace Extreme.Mathematics.LinearAlgebra
             if(Object.ReferenceEquals(columns, null))
                 throw new ArgumentNullException("columns");
             if(values.Length != rows.Length)
-                ThrowHelper.ThrowArrayLengthMismatchException("values", "rows");
+                ThrowHelper.ThrowDimensionMismatch("values", "rows");
             if(values.Length != columns.Length)
-                ThrowHelper.ThrowArrayLengthMismatchException("values", "columns");
+                ThrowHelper.ThrowDimensionMismatch("values", "columns");
 
             // Entries are inserted one at a time in array order, so an exception partway through
             // leaves the earlier entries inserted.
@@ -507,7 +507,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             if(Object.ReferenceEquals(rows, null))
                 throw new ArgumentNullException("rows");
             if(values.Length != rows.Length)
-                ThrowHelper.ThrowArrayLengthMismatchException("values", "rows");
+                ThrowHelper.ThrowDimensionMismatch("values", "rows");
 
             // The column index is shared by every entry; rows[i] supplies each row.
             for(int i=0; i<values.Length; ++i)
@@ -557,7 +557,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             if(Object.ReferenceEquals(columns, null))
                 throw new ArgumentNullException("columns");
             if(values.Length != columns.Length)
-                ThrowHelper.ThrowArrayLengthMismatchException("values", "columns");
+                ThrowHelper.ThrowDimensionMismatch("values", "columns");
 
             // The row index is shared by every entry; columns[i] supplies each column.
             for(int i=0; i<values.Length; ++i)
@@ -702,7 +702,7 @@ namespace Extreme.Mathematics.LinearAlgebra
         {
             // The squareness check runs before the LU factorization is built.
             if(this.ColumnCount != this.RowCount)
-                throw ExceptionHelper.CreateMatrixNotSquareException();
+                throw new MatrixNotSquareException();
 
             // The determinant is computed from an LU factorization of this matrix.
             LuFactorization decomp = new LuFactorization(this, false);
@@ -743,7 +743,7 @@ namespace Extreme.Mathematics.LinearAlgebra
                 return base.Add(transposeA, transposeB, factor, matrix);
 
             // Check dimensions
-            ExceptionHelper.CheckDimensionsAdd(this, transposeA, transposeB, matrix);
+            ThrowHelper.CheckDimensionsAdd(this, transposeA, transposeB, matrix);
 
             SparseMatrix result;
 
@@ -810,11 +810,11 @@ namespace Extreme.Mathematics.LinearAlgebra
 
             // Dimension checking
             if(matrix.RowCount != sparseMatrix.RowCount)
-                throw ExceptionHelper.CreateRowCountMismatchException("matrix", "sparseMatrix");
+                throw new DimensionMismatchException(DimensionType.Row, "matrix", DimensionType.Row, "sparseMatrix");
             // Dimensions are checked after the possible swap, so the parameter names in the
             // exception refer to the operands as they are at this point.
             if(matrix.ColumnCount != sparseMatrix.ColumnCount)
-                throw ExceptionHelper.CreateColumnCountMismatchException("matrix", "sparseMatrix");
+                throw new DimensionMismatchException(DimensionType.Column, "matrix", DimensionType.Column, "sparseMatrix");
 
             // The result starts as a copy of the sparse operand, so positions where that operand
             // is zero stay zero without being visited.

@@ -136,7 +136,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             if (values == null)
                 throw new ArgumentNullException("values");
             if (indexes.Length != values.Length)
-                ThrowHelper.ThrowIncompatibleArrayLengths("indexes", "values");
+                ThrowHelper.ThrowDimensionMismatch("indexes", "values");
 
             // Check if there are any indexes out of range
             for (int j = 0; j < indexes.Length; j++)
@@ -561,7 +561,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             if (vector == null)
                 throw new ArgumentNullException("vector");
             if (this.Length != vector.Length)
-                ThrowHelper.ThrowIncompatibleTargetVectorDimensions("vector");
+                ThrowHelper.ThrowDimensionMismatch("vector");
 
             // Only stored entries are divided. Implicit zeroes stay zero even where the divisor is
             // zero, whereas a dense division would give NaN there.
@@ -582,7 +582,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             if (vector == null)
                 throw new ArgumentNullException("vector");
             if (this.Length != vector.Length)
-                ThrowHelper.ThrowIncompatibleTargetVectorDimensions("vector");
+                ThrowHelper.ThrowDimensionMismatch("vector");
 
             // Counts entries dropped because the other vector is zero there. Survivors are moved
             // down by that count so the order stays compact, with no new array.
@@ -863,7 +863,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             if (vector == null)
                 throw new ArgumentNullException("vector");
             if (Length != vector.Length)
-                ThrowHelper.ThrowIncompatibleTargetVectorDimensions("vector");
+                ThrowHelper.ThrowDimensionMismatch("vector");
 
             // Special cases
             if (factor == 0)
@@ -964,7 +964,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             if (vector == null)
                 throw new ArgumentNullException("vector");
             if (Length != vector.Length)
-                ThrowHelper.ThrowIncompatibleTargetVectorDimensions("vector");
+                ThrowHelper.ThrowDimensionMismatch("vector");
 
             // Take special cases into account
             // The compiler will convert this into a jump table
@@ -1021,7 +1021,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             if (vector == null)
                 throw new ArgumentNullException("vector");
             if (Length != vector.Length)
-                ThrowHelper.ThrowIncompatibleTargetVectorDimensions("vector");
+                ThrowHelper.ThrowDimensionMismatch("vector");
 
             // Take special cases into account
             // The compiler will convert this into a jump table

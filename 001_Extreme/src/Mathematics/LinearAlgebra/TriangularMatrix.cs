@@ -612,9 +612,9 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 		Vector vector, TransposeOperation trans,
 		double beta, DenseVector resultVector)
     {
-		// Presumably validates the arguments before any work is done; resultVector is scaled
+		// Checks the dimensions before any work is done; resultVector is scaled
 		// below, so it must not be the input vector.
-		YU.O(this, vector, trans, resultVector);
+		ThrowHelper.CheckProductDimensions(this, vector, trans, resultVector);
 
 		DenseVector denseVector = vector as DenseVector;
 
@@ -1554,9 +1554,8 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 	/// </summary>
 	public override bool IsSingular()
 	{
-		// The helper presumably returns the exception to throw for a non-square matrix.
 		if (this.RowCount != this.ColumnCount)
-			throw YU.Z();
+			throw new MatrixNotSquareException();
 
 		// We scan through the diagonal looking for a zero
 
@@ -1581,7 +1580,7 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 	public override double GetDeterminant()
 	{
 		if (this.RowCount != this.ColumnCount)
-			throw YU.Z();
+			throw new MatrixNotSquareException();
 
 		// A unit triangular matrix has determinant 1.
 		if (unitDiagonal == MatrixDiagonal.UnitDiagonal)
@@ -1610,7 +1609,7 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 		// Sanity check
 
 		if (this.RowCount != this.ColumnCount)
-			throw YU.Z();
+			throw new MatrixNotSquareException();
 
 		// The shallow copy shares storage, so without cloning the inverse is written over this
 		// matrix's data.
@@ -1638,7 +1637,7 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 	public override double EstimateConditionNumber()
 	{
 		if (this.RowCount != this.ColumnCount)
-			throw YU.Z();
+			throw new MatrixNotSquareException();
 
 		int info;
 		double result;

@@ -210,10 +210,10 @@ namespace Extreme.Mathematics.Optimization
             int n;
 
             if (initialGuess == null)
-                ThrowHelper.Throw("solveNoInitialGuess");
+                ThrowHelper.ThrowInvalidOperation("solveNoInitialGuess");
 
             if (objectiveFunction == null)
-                ThrowHelper.Throw("optNoObjectiveFunction");
+                ThrowHelper.ThrowInvalidOperation("optNoObjectiveFunction");
 
             // set up values
             n = dimensions = initialGuess.Length;

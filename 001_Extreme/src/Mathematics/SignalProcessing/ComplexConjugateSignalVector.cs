@@ -92,7 +92,7 @@ namespace Extreme.Mathematics.SignalProcessing
       if (vector == null)
         throw new ArgumentNullException("vector");
       if (this.Length != vector.Length)
-        ThrowHelper.ThrowForArgumentDimensionMismatch("vector");
+        ThrowHelper.ThrowDimensionMismatch("vector");
 
       for (int i = 0; i < storage.Values.Length; i++)
         storage[i] *= vector.GetValue(i);

@@ -485,12 +485,12 @@ namespace Extreme.Mathematics.SignalProcessing
             if (outputFormat == RealFftFormat.TwoSided)
             {
                 if (output.RowCount != input.RowCount)
-                    ThrowHelper.ThrowArgument("input", "output");
+                    ThrowHelper.ThrowDimensionMismatch("input", "output");
             }
             else if (outputFormat == RealFftFormat.OneSided || outputFormat == RealFftFormat.OneSidedRaw)
             {
                 if (output.RowCount != (input.RowCount / 2) + 1)
-                    ThrowHelper.ThrowArgument("input", "output");
+                    ThrowHelper.ThrowDimensionMismatch("input", "output");
             }
             else
                 throw new ArgumentOutOfRangeException("outputFormat");
@@ -741,12 +741,12 @@ namespace Extreme.Mathematics.SignalProcessing
             if (outputFormat == RealFftFormat.TwoSided)
             {
                 if (output.RowCount != input.RowCount)
-                    ThrowHelper.ThrowArgument("input", "output");
+                    ThrowHelper.ThrowDimensionMismatch("input", "output");
             }
             else if (outputFormat == RealFftFormat.OneSided || outputFormat == RealFftFormat.OneSidedRaw)
             {
                 if (input.RowCount != (output.RowCount / 2) + 1)
-                    ThrowHelper.ThrowArgument("input", "output");
+                    ThrowHelper.ThrowDimensionMismatch("input", "output");
             }
             else
                 throw new ArgumentOutOfRangeException("outputFormat");

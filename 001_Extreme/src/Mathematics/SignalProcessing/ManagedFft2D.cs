@@ -133,7 +133,7 @@ namespace Extreme.Mathematics.SignalProcessing
             // The null checks are absent here, so a null array fails inside the row pass rather
             // than with ArgumentNullException.
             if (object.ReferenceEquals(input, output) && !InPlace)
-                ThrowHelper.ThrowArgument("The input and output are the same, but the transform was not set up for in place calculation.");
+                throw new ArgumentException("The input and output are the same, but the transform was not set up for in place calculation.");
 
             Commit();
             // First, calculate the 1D FFTs along the rows
@@ -271,9 +271,9 @@ namespace Extreme.Mathematics.SignalProcessing
             // Unlike the other domain checks, this one throws an argument exception rather than an
             // invalid-operation exception.
             if (Domain != FftDomain.Complex)
-                ThrowHelper.ThrowArgument("The domain of the FFT is not complex.");
+                throw new ArgumentException("The domain of the FFT is not complex.");
             if (object.ReferenceEquals(input, output) && !InPlace)
-                ThrowHelper.ThrowArgument("The input and output are the same, but the transform was not set up for in place calculation.");
+                throw new ArgumentException("The input and output are the same, but the transform was not set up for in place calculation.");
 
             Commit();
             // First, calculate the 1D FFTs along the rows

@@ -192,8 +192,8 @@ namespace Extreme.Statistics.Tests
 
             StringBuilder builder = new StringBuilder();
             // Each parameter line is written ahead of the common F-test summary.
-            builder.Append(string.Format(Strings.StatNumeratorDegreesOfFreedomParameter, this.NumeratorDegreesOfFreedom));
-            builder.Append(string.Format(Strings.StatDenominatorDegreesOfFreedomParameter, this.DenominatorDegreesOfFreedom));
+            builder.Append(string.Format(StringResources.GetString("statNumeratorDegreesOfFreedomParameter"), this.NumeratorDegreesOfFreedom));
+            builder.Append(string.Format(StringResources.GetString("statDenominatorDegreesOfFreedomParameter"), this.DenominatorDegreesOfFreedom));
             builder.Append(this.SummarizeSimpleTest("F", options));
 
             return builder.ToString();

@@ -141,7 +141,7 @@ namespace Extreme.Statistics.Tests
                     default:
                         // Any enum value not listed here throws, so a new location measure must be
                         // added to this switch.
-                        ThrowHelper.ThrowInvalidEnumValue();
+                        ThrowHelper.ThrowInvalidOperation();
                         break;
                 }
                 double subSum = 0.0;
@@ -201,8 +201,8 @@ namespace Extreme.Statistics.Tests
             CheckCalculated();
 
             StringBuilder builder = new StringBuilder();
-            builder.Append(string.Format(Strings.StatNumeratorDegreesOfFreedomParameter, this.NumeratorDegreesOfFreedom));
-            builder.Append(string.Format(Strings.StatDenominatorDegreesOfFreedomParameter, this.DenominatorDegreesOfFreedom));
+            builder.Append(string.Format(StringResources.GetString("statNumeratorDegreesOfFreedomParameter"), this.NumeratorDegreesOfFreedom));
+            builder.Append(string.Format(StringResources.GetString("statDenominatorDegreesOfFreedomParameter"), this.DenominatorDegreesOfFreedom));
             builder.Append(this.SummarizeSimpleTest("F", options));
 
             return builder.ToString();

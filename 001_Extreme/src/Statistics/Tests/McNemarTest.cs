@@ -20,8 +20,8 @@ namespace Extreme.Statistics.Tests
         {
             if (object.ReferenceEquals(sample1, null)) { throw new ArgumentNullException("sample1"); }
             if (object.ReferenceEquals(sample2, null)) { throw new ArgumentNullException("sample2"); }
-            if (sample1.Scale.Count != 2) { throw new ArgumentException(Strings.StatSampleMustHaveTwoLevels); }
-            if (sample2.Scale.Count != 2) { throw new ArgumentException(Strings.StatSampleMustHaveTwoLevels); }
+            if (sample1.Scale.Count != 2) { throw new ArgumentException(StringResources.GetString("statSampleMustHaveTwoLevels")); }
+            if (sample2.Scale.Count != 2) { throw new ArgumentException(StringResources.GetString("statSampleMustHaveTwoLevels")); }
             if (sample1.Length != sample2.Length) { throw new Extreme.Mathematics.DimensionMismatchException(Mathematics.DimensionType.Length, "sample1", Mathematics.DimensionType.Length, "sample2"); }
 
             this.sample1 = sample1;
@@ -32,8 +32,8 @@ namespace Extreme.Statistics.Tests
         {
             // The samples are checked again because their scales or lengths may have changed since
             // construction.
-            if (sample1.Scale.Count != 2) { ThrowHelper.ThrowArgumentException(Strings.StatSampleMustHaveTwoLevels); }
-            if (sample2.Scale.Count != 2) { ThrowHelper.ThrowArgumentException(Strings.StatSampleMustHaveTwoLevels); }
+            if (sample1.Scale.Count != 2) { throw new ArgumentException(StringResources.GetString("statSampleMustHaveTwoLevels")); }
+            if (sample2.Scale.Count != 2) { throw new ArgumentException(StringResources.GetString("statSampleMustHaveTwoLevels")); }
             if (sample1.Length != sample2.Length) { throw new Extreme.Mathematics.DimensionMismatchException(Mathematics.DimensionType.Length, "sample1", Mathematics.DimensionType.Length, "sample2"); }
 
             int n01 = 0;

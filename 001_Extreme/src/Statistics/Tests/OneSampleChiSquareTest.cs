@@ -175,7 +175,7 @@ namespace Extreme.Statistics.Tests
             CheckCalculated();
 
             StringBuilder builder = new StringBuilder();
-            builder.Append(string.Format(Strings.StatDegreesOfFreedomParameter, this.DegreesOfFreedom));
+            builder.Append(string.Format(StringResources.GetString("statDegreesOfFreedomParameter"), this.DegreesOfFreedom));
             builder.Append(this.SummarizeSimpleTest("X2", options));
 
             return builder.ToString();

@@ -51,7 +51,7 @@ namespace Extreme.Statistics.Tests
             // The parameterless constructor leaves both the sample and the function unset, so both
             // are checked here.
             if (object.ReferenceEquals(distributionFunction, null)) { throw NullException(); }
-            if (object.ReferenceEquals(Sample, null)) { ThrowHelper.ThrowNullSampleException(); }
+            if (object.ReferenceEquals(Sample, null)) { ThrowHelper.ThrowNoSample(); }
 
             // The limiting distribution is scaled by the square root of the sample size, so the
             // raw maximum difference serves as the statistic.

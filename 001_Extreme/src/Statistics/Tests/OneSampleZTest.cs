@@ -132,7 +132,7 @@ namespace Extreme.Statistics.Tests
             if (Sample is null)
             {
                 if (Double.IsNaN(sampleMean))
-                    ExceptionHelper.ThrowInternalError();
+                    ThrowHelper.ThrowInvalidOperation();
                 if (sampleSize < 1)
                     throw InvalidDataException();
             }

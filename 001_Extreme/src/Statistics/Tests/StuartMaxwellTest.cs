@@ -30,7 +30,7 @@ namespace Extreme.Statistics.Tests
         {
             if (object.ReferenceEquals(sample1, null)) { throw new ArgumentNullException("sample1"); }
             if (object.ReferenceEquals(sample2, null)) { throw new ArgumentNullException("sample2"); }
-            if (sample1.Scale.Count != sample2.Scale.Count) { throw new ArgumentException(Strings.StatSampleMustHaveSameNumberOfLevels); }
+            if (sample1.Scale.Count != sample2.Scale.Count) { throw new ArgumentException(StringResources.GetString("statSampleMustHaveSameNumberOfLevels")); }
             if (sample1.Length != sample2.Length) { throw new Extreme.Mathematics.DimensionMismatchException(Mathematics.DimensionType.Length, "sample1", Mathematics.DimensionType.Length, "sample2"); }
 
             this.sample1 = sample1;
@@ -43,7 +43,7 @@ namespace Extreme.Statistics.Tests
             int k2 = sample2.Scale.Count;
             if (k1 != k2)
             {
-                ThrowHelper.ThrowArgumentException(Strings.StatSampleMustHaveSameNumberOfLevels);
+                throw new ArgumentException(StringResources.GetString("statSampleMustHaveSameNumberOfLevels"));
             }
 
             int N = sample1.Length;

@@ -38,7 +38,7 @@ namespace Extreme.Statistics.Tests
         {
             // Both samples are required; this test has no summary-statistics mode.
             if (Sample1 is null || Sample2 is null)
-                ExceptionHelper.ThrowInternalError();
+                ThrowHelper.ThrowInvalidOperation();
             Distribution = new TwoSampleKolmogorovSmirnovDistribution(Sample1.Length, Sample2.Length);
             double currentMax = 0.0;
             // Each observation moves its empirical CDF up by 1/n. For example, a sample of 4 steps

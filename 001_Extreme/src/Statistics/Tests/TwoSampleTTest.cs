@@ -351,7 +351,7 @@ namespace Extreme.Statistics.Tests
             if (pairing == SamplePairing.Paired)
             {
                 if (Sample1 is null || Sample2 is null)
-                    ExceptionHelper.ThrowInternalError();
+                    ThrowHelper.ThrowInvalidOperation();
                 if (count1 != count2)
                     throw new DimensionMismatchException(DimensionType.Length,
                           "Sample1", DimensionType.Length, "Sample2");

@@ -185,7 +185,7 @@ namespace Extreme.Statistics.TimeSeriesAnalysis {
             }
             // Throws when the source has no date/time variable, since every time-based lookup
             // needs a start of period.
-            if (object.ReferenceEquals(this.startOfPeriodVariable, null)) ThrowHelper.InvalidOperation("No suitable date/time variable.");
+            if (object.ReferenceEquals(this.startOfPeriodVariable, null)) throw new InvalidOperationException("No suitable date/time variable.");
             if (object.ReferenceEquals(endOfPeriodVariable, null)) {
                 endOfPeriodVariable = this.startOfPeriodVariable;
             }
@@ -199,7 +199,7 @@ namespace Extreme.Statistics.TimeSeriesAnalysis {
         /// falls back to the start, meaning instantaneous data.
         /// </summary>
         void TestVariables() {
-            if (object.ReferenceEquals(startOfPeriodVariable, null)) ThrowHelper.TimeSeriesNotSet();
+            if (object.ReferenceEquals(startOfPeriodVariable, null)) ThrowHelper.ThrowInvalidOperation();
             if (object.ReferenceEquals(endOfPeriodVariable, null)) endOfPeriodVariable = startOfPeriodVariable;
         }
         #endregion

@@ -106,7 +106,7 @@ namespace Extreme.Mathematics.Curves.Nonlinear
 				throw new ArgumentNullException("derivatives");
 			if (derivatives.Length < 4)
 				throw new DimensionMismatchException(DimensionType.Length, "derivatives",
-				                                     LocalizationManager.GetString("dimensionMismatchNotEnoughElements"));
+				                                     StringResources.GetString("dimensionMismatchNotEnoughElements"));
 
 			double a = Parameters[0];
 			double b = Parameters[1];

@@ -69,7 +69,7 @@ namespace Extreme.Mathematics.Curves.Nonlinear
 				throw new ArgumentNullException("derivatives");
 			if (derivatives.Length < 4)
 				throw new DimensionMismatchException(DimensionType.Length, "derivatives",
-				                                     LocalizationManager.GetString("dimensionMismatchNotEnoughElements"));
+				                                     StringResources.GetString("dimensionMismatchNotEnoughElements"));
 
 			double b = Parameters[1];
 			double c = Parameters[2];	

@@ -135,7 +135,7 @@ namespace Extreme.Mathematics.Curves.Nonlinear
 				throw new ArgumentNullException("derivatives");
 			if (derivatives.Length < this.degreeOfDenominator + this.degreeOfNumerator + 1)
 				throw new DimensionMismatchException(DimensionType.Length, "derivatives",
-				                                     LocalizationManager.GetString("dimensionMismatchNotEnoughElements"));
+				                                     StringResources.GetString("dimensionMismatchNotEnoughElements"));
 			double numerator = Parameters[this.degreeOfNumerator];
 			for (int i = this.degreeOfNumerator - 1; i >= 0; i--)
 			{

@@ -122,7 +122,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       if (result == null)
         result = Vector<Complex<T>>.Create(rightHandSide.Length);
       else if (result.Length != rightHandSide.Length)
-        ExceptionHelper.ResultVectorHasWrongDimension("rightHandSide", "result");
+        ThrowHelper.ThrowDimensionMismatch("rightHandSide", "result");
 
       DenseVector<Complex<T>> denseResult = result.AsDenseVector();
       Vector<Complex<T>> copy = rightHandSide.CopyTo(denseResult);

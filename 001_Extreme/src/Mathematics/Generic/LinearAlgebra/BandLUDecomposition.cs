@@ -190,7 +190,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       if (result == null)
         result = Vector<A>.Create(rightHandSide.Length);
       else if (result.Length != rightHandSide.Length)
-        ExceptionHelper.ResultVectorHasWrongDimension("rightHandSide", "result");
+        ThrowHelper.ThrowDimensionMismatch("rightHandSide", "result");
 
       DenseVector<A> denseResult = result.AsDenseVector();
       Vector<A> copy = rightHandSide.CopyTo(denseResult);
@@ -333,7 +333,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
     public override Matrix<A> GetInverse(bool overwriteBaseMatrix)
     {
       if (BaseMatrix.RowCount != BaseMatrix.ColumnCount)
-        throw new DimensionMismatchException("matrixNotSquare".GetLocalized());
+        throw new DimensionMismatchException(StringResources.GetString("matrixNotSquare"));
 
       Decompose();
 

@@ -1292,11 +1292,11 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
 			if (RowCount > destination.RowCount)
 				throw new DimensionMismatchException(DimensionType.Row,
-					"destination", Text.DimensionMismatchNotEnoughRows);
+					"destination", StringResources.GetString("dimensionMismatchNotEnoughRows"));
 
 			if (ColumnCount > destination.ColumnCount)
 				throw new DimensionMismatchException(DimensionType.Column,
-					"destination", Text.DimensionMismatchNotEnoughColumns);
+					"destination", StringResources.GetString("dimensionMismatchNotEnoughColumns"));
 
 			// Copies only the stored diagonals. Elements of destination outside the band are left
 			// as they were.
@@ -1455,10 +1455,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 					if (ReferenceEquals(result, null))
 						result = Vector<T>.Create(rightHandSide.Length);
 					else if (result.Length != rightHandSide.Length)
-						Error.Length("rightHandSide", "result");
+						ThrowHelper.ThrowDimensionMismatch("rightHandSide", "result");
 
 					if (RowCount < ColumnCount)
-						throw new DimensionMismatchException(Text.MatrixNotSquareInstance);
+						throw new DimensionMismatchException(StringResources.GetString("matrixNotSquareInstance"));
 
 					// A zero on the diagonal makes a triangular matrix singular, so this is
 					// checked before the substitution.
@@ -1477,7 +1477,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 					return inPlaceVector.CopyTo(result);
 			}
 
-			Error.Unreachable();
+			ThrowHelper.ThrowInvalidOperation();
 			return null;
 		}
 
@@ -1533,7 +1533,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 					return inPlaceMatrix.CopyTo(result);
 			}
 
-			Error.Unreachable();
+			ThrowHelper.ThrowInvalidOperation();
 			return null;
 		}
 
@@ -1573,7 +1573,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 					return determinant;
 			}
 
-			Error.Unreachable();
+			ThrowHelper.ThrowInvalidOperation();
 			return default(T);
 		}
 		#endregion
@@ -1601,7 +1601,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 					return null;
 			}
 
-			Error.Unreachable();
+			ThrowHelper.ThrowInvalidOperation();
 			return null;
 		}
 		#endregion
@@ -1622,7 +1622,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 					return false;
 			}
 
-			Error.Unreachable();
+			ThrowHelper.ThrowInvalidOperation();
 			return false;
 		}
 		#endregion
@@ -1643,7 +1643,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 					return default(T);
 			}
 
-			Error.Unreachable();
+			ThrowHelper.ThrowInvalidOperation();
 			return default(T);
 		}
 		#endregion

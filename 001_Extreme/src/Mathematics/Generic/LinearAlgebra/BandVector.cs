@@ -487,7 +487,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 throw new ArgumentNullException("vector");
 
             if (Length != vector.Length)
-                ThrowHelper.ThrowLengthsMustMatch("vector");
+                ThrowHelper.ThrowDimensionMismatch("vector");
 
             BandVector<T> bv = vector as BandVector<T>;
             if (bv != null)
@@ -530,7 +530,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 throw new ArgumentNullException("vector");
 
             if (Length != vector.Length)
-                ThrowHelper.ThrowLengthsMustMatch("vector");
+                ThrowHelper.ThrowDimensionMismatch("vector");
 
             // Only band components are updated. Outside the band 0 * x stays 0, although 0 / x is
             // not computed there.
@@ -547,7 +547,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 throw new ArgumentNullException("vector");
 
             if (Length != vector.Length)
-                ThrowHelper.ThrowLengthsMustMatch("vector");
+                ThrowHelper.ThrowDimensionMismatch("vector");
 
             for (int i = startIndex; i < endIndex; i++)
             {
@@ -568,7 +568,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 throw new ArgumentNullException("vector");
 
             if (Length != vector.Length)
-                ThrowHelper.ThrowLengthsMustMatch("vector");
+                ThrowHelper.ThrowDimensionMismatch("vector");
 
             BandVector<T> bv = vector as BandVector<T>;
             if (bv != null)
@@ -870,7 +870,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (right == null)
                 throw new ArgumentNullException("right");
             if (right.Length != left.Length)
-                ThrowHelper.ThrowLengthsMustMatch("left", "right");
+                ThrowHelper.ThrowDimensionMismatch("left", "right");
             // Swapping band storage directly needs identical bands. Otherwise some values would
             // move onto read-only zeros.
             if (left.startIndex != right.startIndex || left.endIndex != right.endIndex)

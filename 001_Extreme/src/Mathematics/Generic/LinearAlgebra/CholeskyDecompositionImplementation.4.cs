@@ -36,7 +36,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (Object.ReferenceEquals(result, null))
                 result = Vector<A>.Create(rightHandSide.Length);
             else if (result.Length != rightHandSide.Length)
-                GY.V("rightHandSide", "result");
+                ThrowHelper.ThrowDimensionMismatch("rightHandSide", "result");
 
             //
             // Solve the system
@@ -95,9 +95,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             else
             {
                 if (result.RowCount != rightHandSide.RowCount)
-                    throw YU.O("rightHandSide", "result");
+                    throw new DimensionMismatchException(DimensionType.Row, "rightHandSide", DimensionType.Row, "result");
                 if (result.ColumnCount != rightHandSide.ColumnCount)
-                    throw YU.V("rightHandSide", "result");
+                    throw new DimensionMismatchException(DimensionType.Column, "rightHandSide", DimensionType.Column, "result");
             }
 
             //

@@ -142,7 +142,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 // shorter vectors are rejected.
                 if (vector.Length < Math.Min(
                     decomposition.BaseMatrix.ColumnCount, decomposition.BaseMatrix.RowCount))
-                    throw Extreme.Mathematics.Vector.Error.DimensionMismatch("vector");
+                    throw new DimensionMismatchException(DimensionType.Length, "vector");
                 decomposition.Decompose();
                 workArray = vector.AsenumArray1D();
                 CoreImplementations<A>.Decompositions.QRUnitaryMultiply(
@@ -169,7 +169,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 if (side == MatrixOperationSide.Left)
                 {
                     if (matrix.RowCount != decomposition.BaseMatrix.RowCount)
-                        throw Matrix.Error.RowDimensionMismatch("matrix");
+                        throw new DimensionMismatchException(DimensionType.Row, "matrix", DimensionType.Row);
                     // Sizes a workspace at 32 entries for each column being transformed.
                     workDimension = 32 * matrix.ColumnCount;
                 }

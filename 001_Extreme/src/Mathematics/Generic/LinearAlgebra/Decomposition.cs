@@ -239,7 +239,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 // Overwrite is frozen once Done is set, since the input matrix may already have
                 // been modified.
                 if (isDone)
-                    ThrowHelper.ThrowChangingNotAllowed();
+                    ThrowHelper.ThrowInvalidOperation();
                 overwrite = value;
             }
         }

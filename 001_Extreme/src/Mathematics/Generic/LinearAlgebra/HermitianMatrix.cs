@@ -236,9 +236,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (startColumn < 0 || startColumn >= matrix.ColumnCount)
                 throw new ArgumentOutOfRangeException("startColumn");
             if (startRow + dimension > matrix.RowCount)
-                throw new ArgumentException(Strings.DimensionMismatchNotEnoughRows);
+                throw new ArgumentException(StringResources.GetString("dimensionMismatchNotEnoughRows"));
             if (startColumn + dimension > matrix.ColumnCount)
-                throw new ArgumentException(Strings.DimensionMismatchNotEnoughColumns);
+                throw new ArgumentException(StringResources.GetString("dimensionMismatchNotEnoughColumns"));
 
             // A shared array cannot have its diagonal adjusted, so a reused block is refused
             // unless every diagonal element equals its own conjugate.
@@ -306,9 +306,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (startColumn < 0 || startColumn >= matrix.ColumnCount)
                 throw new ArgumentOutOfRangeException("startColumn");
             if (startRow + dimension > matrix.RowCount)
-                throw new ArgumentException(Strings.DimensionMismatchNotEnoughRows);
+                throw new ArgumentException(StringResources.GetString("dimensionMismatchNotEnoughRows"));
             if (startColumn + dimension > matrix.ColumnCount)
-                throw new ArgumentException(Strings.DimensionMismatchNotEnoughColumns);
+                throw new ArgumentException(StringResources.GetString("dimensionMismatchNotEnoughColumns"));
 
             // Starts from a zero-filled column-major array of dimension*dimension elements, so the
             // unused triangle holds zeros.

@@ -560,7 +560,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
     public override T GetDeterminant()
     {
       if (BaseMatrix.RowCount != BaseMatrix.ColumnCount)
-        throw new DimensionMismatchException("matrixNotSquare".GetLocalized());
+        throw new DimensionMismatchException(StringResources.GetString("matrixNotSquare"));
 
       Decompose();
 

@@ -48,7 +48,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (Object.ReferenceEquals(result, null))
                 result = Vector<A>.Create(rightHandSide.Length);
             else if (result.Length != rightHandSide.Length)
-                GY.V("rightHandSide", "result");
+                ThrowHelper.ThrowDimensionMismatch("rightHandSide", "result");
 
             //
             // Solve the system
@@ -87,7 +87,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             //
             if (BaseMatrix.RowCount != rightHandSide.RowCount)
             {
-                throw YU.O("rightHandSide");
+                throw new DimensionMismatchException(DimensionType.Row, "rightHandSide", DimensionType.Row);
             }
 
             bool isReplaced = Factor(false);
@@ -113,9 +113,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             else
             {
                 if (result.RowCount != rightHandSide.RowCount)
-                    throw YU.O("rightHandSide", "result");
+                    throw new DimensionMismatchException(DimensionType.Row, "rightHandSide", DimensionType.Row, "result");
                 if (result.ColumnCount != rightHandSide.ColumnCount)
-                    throw YU.V("rightHandSide", "result");
+                    throw new DimensionMismatchException(DimensionType.Column, "rightHandSide", DimensionType.Column, "result");
             }
 
             //

@@ -216,9 +216,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         {
             // Check bounds.
             if ((row < 0) || (row >= RowCount))
-                GY.O("row");
+                ThrowHelper.ThrowArgumentOutOfRange("row");
             if ((column < 0) || (column >= ColumnCount))
-                GY.O("column");
+                ThrowHelper.ThrowArgumentOutOfRange("column");
 
             // Direct the call to the base matrix.
             if ((transpose & TransposeOperation.Transpose) == 0)

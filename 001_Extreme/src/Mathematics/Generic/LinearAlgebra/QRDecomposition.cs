@@ -157,7 +157,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // Only the first min(rows, columns) entries are touched by the reflectors, so a
             // shorter vector cannot be transformed.
             if (vector.Length < Math.Min(BaseMatrix.ColumnCount, BaseMatrix.RowCount))
-                throw Vector<T>.Error.DimensionMismatch("vector");
+                throw new DimensionMismatchException(DimensionType.Length, "vector");
 
             Decompose();
 
@@ -225,7 +225,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (side == MatrixOperationSide.Left)
             {
                 if (matrix.RowCount != BaseMatrix.RowCount)
-                    throw Matrix.Error.RowDimensionMismatch("matrix");
+                    throw new DimensionMismatchException(DimensionType.Row, "matrix", DimensionType.Row);
                 return OrthogonalFactor.SolveInto(
                     operation ^ TransposeOperation.ConjugateTranspose, matrix, matrix).AsDenseMatrix();
             }
@@ -479,7 +479,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             LinearOperator<T>.VerifyNonNull(rightHandSide, "rightHandSide");
 
             if (this.BaseMatrix.RowCount != rightHandSide.RowCount)
-                throw Matrix.Error.RowDimensionMismatch("rightHandSide");
+                throw new DimensionMismatchException(DimensionType.Row, "rightHandSide", DimensionType.Row);
 
             this.Decompose();
 

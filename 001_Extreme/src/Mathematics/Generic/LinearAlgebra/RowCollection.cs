@@ -51,13 +51,13 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public Vector<T> this[int index]
         {
             get {
-                if ((index < 0) || (index >= matrix.RowCount)) GY.O("index");
+                if ((index < 0) || (index >= matrix.RowCount)) ThrowHelper.ThrowArgumentOutOfRange("index");
                 // Returns the row as the matrix gives it; the return value of the getter is not
                 // copied by this code.
                 return matrix.GetRow(index);
             }
             set {
-                if ((index < 0) || (index >= matrix.RowCount)) GY.O("index");
+                if ((index < 0) || (index >= matrix.RowCount)) ThrowHelper.ThrowArgumentOutOfRange("index");
                 ArgumentCheck.NotNull(value, "value");
                 // The row of the matrix is overwritten with the values of the given vector; the
                 // collection is never resized.

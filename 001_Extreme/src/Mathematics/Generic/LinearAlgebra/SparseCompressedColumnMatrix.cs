@@ -181,9 +181,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (values is null)
                 throw new ArgumentNullException("values");
             if (values.Length != rowIndexes.Length)
-                ExceptionHelper.Throw("values", "rowIndexes");
+                ThrowHelper.ThrowDimensionMismatch("values", "rowIndexes");
             if (values.Length != columnIndexes.Length)
-                ExceptionHelper.Throw("values", "columnIndexes");
+                ThrowHelper.ThrowDimensionMismatch("values", "columnIndexes");
 
             InsertEntries(values, rowIndexes, columnIndexes);
         }
@@ -395,7 +395,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                         // Reserve(NonzeroCount + 1) has already guaranteed at least one free slot
                         // somewhere. Finding none on either side means the pointer arrays are
                         // inconsistent.
-                        ExceptionHelper.Throw("Internal error. Unable to locate free space even though it must exist.");
+                        throw new InvalidOperationException("Internal error. Unable to locate free space even though it must exist.");
                     }
                 }
             }
@@ -3603,7 +3603,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 if (vector is null)
                     throw new ArgumentNullException("vector");
                 if (Length != vector.Length)
-                    ExceptionHelper.ThrowDimensionMismatch("vector");
+                    ThrowHelper.ThrowDimensionMismatch("vector");
 
                 int start = matrix.pointerB[column];
                 int end = matrix.pointerE[column];
@@ -3724,7 +3724,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 if (vector is null)
                     throw new ArgumentNullException("vector");
                 if (Length != vector.Length)
-                    ExceptionHelper.ThrowDimensionMismatch("vector");
+                    ThrowHelper.ThrowDimensionMismatch("vector");
 
                 int start = matrix.pointerB[column];
                 int end = matrix.pointerE[column];
@@ -3740,7 +3740,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 if (vector is null)
                     throw new ArgumentNullException("vector");
                 if (Length != vector.Length)
-                    ExceptionHelper.ThrowDimensionMismatch("vector");
+                    ThrowHelper.ThrowDimensionMismatch("vector");
 
                 // Entries whose factor is zero are removed by compacting the rest leftward, as in
                 // DropEntries. The matrix count is adjusted directly.
@@ -3981,7 +3981,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 if (vector is null)
                     throw new ArgumentNullException("vector");
                 if (Length != vector.Length)
-                    ExceptionHelper.ThrowDimensionMismatch("vector");
+                    ThrowHelper.ThrowDimensionMismatch("vector");
 
                 T sum = Operations<T>.Zero;
                 for (int column = 0; column < matrix.ColumnCount; column++)

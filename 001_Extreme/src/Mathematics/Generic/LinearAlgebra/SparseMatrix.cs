@@ -228,7 +228,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 default:
                     // Any structure value not listed above is treated as an internal failure. The
                     // return only satisfies the compiler.
-                    ThrowHelper.Fail();
+                    ThrowHelper.ThrowInvalidOperation();
                     return default(T);
             }
         }
@@ -320,9 +320,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (rows == null) throw new ArgumentNullException("rows");
             if (columns == null) throw new ArgumentNullException("columns");
             if (values.Length != rows.Length)
-                ThrowHelper.ThrowLengthMismatch("values", "rows");
+                ThrowHelper.ThrowDimensionMismatch("values", "rows");
             if (values.Length != columns.Length)
-                ThrowHelper.ThrowLengthMismatch("values", "columns");
+                ThrowHelper.ThrowDimensionMismatch("values", "columns");
 
             // Insertion is not atomic. If InsertEntry throws partway through, the entries inserted
             // before it remain in the matrix.
@@ -342,7 +342,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (values == null) throw new ArgumentNullException("values");
             if (rows == null) throw new ArgumentNullException("rows");
             if (values.Length != rows.Length)
-                ThrowHelper.ThrowLengthMismatch("values", "rows");
+                ThrowHelper.ThrowDimensionMismatch("values", "rows");
 
             for (int i = 0; i < values.Length; i++)
                 InsertEntry(values[i], rows[i], column);
@@ -360,7 +360,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (values == null) throw new ArgumentNullException("values");
             if (columns == null) throw new ArgumentNullException("columns");
             if (values.Length != columns.Length)
-                ThrowHelper.ThrowLengthMismatch("values", "columns");
+                ThrowHelper.ThrowDimensionMismatch("values", "columns");
 
             for (int i = 0; i < values.Length; i++)
                 InsertEntry(values[i], row, columns[i]);

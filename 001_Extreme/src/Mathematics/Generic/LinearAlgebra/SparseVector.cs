@@ -90,7 +90,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			if (values == null)
 			    throw new ArgumentNullException("values");
 			if (indexes.Length != values.Length)
-			    GY.V("indexes", "values");
+			    ThrowHelper.ThrowDimensionMismatch("indexes", "values");
 
 			for (int i = 0; i < indexes.Length; i++)
 			{
@@ -539,7 +539,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			    throw new ArgumentNullException("vector");
 
 			if (Length != vector.Length)
-			    GY.Z("vector");
+			    ThrowHelper.ThrowDimensionMismatch("vector");
 
 			// Only stored entries are divided. Components that are zero here stay zero, without
 			// computing 0 divided by the other vector's value.
@@ -558,7 +558,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			    throw new ArgumentNullException("vector");
 
 			if (Length != vector.Length)
-			    GY.Z("vector");
+			    ThrowHelper.ThrowDimensionMismatch("vector");
 
 			var removed = 0;
 
@@ -834,7 +834,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 throw new ArgumentNullException("vector");
 
             if (Length != vector.Length)
-                GY.Z("vector");
+                ThrowHelper.ThrowDimensionMismatch("vector");
 
             if (Operations<T>.IsZero(factor))
                 return this;
@@ -930,7 +930,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			    throw new ArgumentNullException("vector");
 
 			if (Length != vector.Length)
-			    GY.Z("vector");
+			    ThrowHelper.ThrowDimensionMismatch("vector");
 
 			// With at most one stored entry, one lookup in the other vector is enough.
 			switch (storedCount)

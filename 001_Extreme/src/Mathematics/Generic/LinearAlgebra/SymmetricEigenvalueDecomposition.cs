@@ -183,7 +183,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             this.YF();
             LinearOperator<A>.YF(rightHandSide, "rightHandSide");
             if (this.BaseMatrix.RowCount != rightHandSide.RowCount)
-                throw YU.O("rightHandSide");
+                throw new DimensionMismatchException(DimensionType.Row, "rightHandSide", DimensionType.Row);
             Decompose();
             if (this.IsSingular()) throw new MatrixSingularException();
 

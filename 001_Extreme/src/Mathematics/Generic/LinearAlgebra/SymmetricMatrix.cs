@@ -95,9 +95,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra {
         throw new ArgumentOutOfRangeException("startColumn");
 
       if (startRow + dimension > matrix.RowCount)
-        throw new ArgumentException(Strings.dimensionMismatchNotEnoughRows);
+        throw new ArgumentException(StringResources.GetString("dimensionMismatchNotEnoughRows"));
       if (startColumn + dimension > matrix.ColumnCount)
-        throw new ArgumentException(Strings.dimensionMismatchNotEnoughColumns);
+        throw new ArgumentException(StringResources.GetString("dimensionMismatchNotEnoughColumns"));
 
       // The result shares the source array; only the triangle named by triangleMode is read
       // afterwards, and writes through the result change the source until CloneData is called.
@@ -145,9 +145,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra {
         throw new ArgumentOutOfRangeException("startColumn");
       
       if (startRow + dimension > matrix.RowCount)
-        throw new ArgumentException(Strings.dimensionMismatchNotEnoughRows);
+        throw new ArgumentException(StringResources.GetString("dimensionMismatchNotEnoughRows"));
       if (startColumn + dimension > matrix.ColumnCount)
-        throw new ArgumentException(Strings.dimensionMismatchNotEnoughColumns);
+        throw new ArgumentException(StringResources.GetString("dimensionMismatchNotEnoughColumns"));
 
       // Builds a new matrix, so unlike the dense overload the result never shares storage with the
       // source.
@@ -969,7 +969,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra {
         throw new ArgumentNullException("matrix");
 
       if (!matrix.IsSymmetrical)
-        ThrowHelper.ThrowArgumentException("'matrix' must be a symmetrical matrix.");
+        throw new ArgumentException("'matrix' must be a symmetrical matrix.");
       if (RowCount != matrix.RowCount)
         throw new DimensionMismatchException(DimensionType.Row, "matrix", DimensionType.Row);
       if (ColumnCount != matrix.ColumnCount)

@@ -743,9 +743,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // A solve needs the triangle to be square on the stored side. An upper matrix with
             // more columns than rows, or a lower matrix with more rows than columns, is rejected.
             if (RowCount < ColumnCount && IsUpperTriangular)
-                throw new DimensionMismatchException(ResourceStrings.GetString("matrixNotSquareInstance"));
+                throw new DimensionMismatchException(StringResources.GetString("matrixNotSquareInstance"));
             if (ColumnCount < RowCount && IsLowerTriangular)
-                throw new DimensionMismatchException(ResourceStrings.GetString("matrixNotSquareInstance"));
+                throw new DimensionMismatchException(StringResources.GetString("matrixNotSquareInstance"));
             // The singularity check runs before any copying, so a singular matrix throws without
             // touching result.
             if (IsSingular()) throw new MatrixSingularException();
@@ -774,9 +774,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (ColumnCount != rightHandSide.RowCount)
                 throw new DimensionMismatchException(DimensionType.Length, "rightHandSide", DimensionType.Column);
             if (RowCount < ColumnCount && IsUpperTriangular)
-                throw new DimensionMismatchException(ResourceStrings.GetString("matrixNotSquareInstance"));
+                throw new DimensionMismatchException(StringResources.GetString("matrixNotSquareInstance"));
             if (ColumnCount < RowCount && IsLowerTriangular)
-                throw new DimensionMismatchException(ResourceStrings.GetString("matrixNotSquareInstance"));
+                throw new DimensionMismatchException(StringResources.GetString("matrixNotSquareInstance"));
             if (IsSingular()) throw new MatrixSingularException();
 
             result = rightHandSide.CopyToOrClone(result, CloningMethod.AllElementsWritable);

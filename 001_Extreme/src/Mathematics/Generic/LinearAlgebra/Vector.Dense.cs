@@ -683,7 +683,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 throw new ArgumentNullException(nameof(vector));
             // The lengths must match before any element is changed.
             if (this.Length != vector.Length)
-                ExceptionHelper.ThrowDimensionMismatchException(nameof(vector));
+                ThrowHelper.ThrowDimensionMismatch(nameof(vector));
 
             // Dense vectors use the combined scale-and-add routine on both storages; others visit
             // only nonzero components.
@@ -714,7 +714,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (object.ReferenceEquals(rightDense, null))
                 return base.AddScaledAsLeftCore(factor, right, result);
             if (this.Length != right.Length)
-                ExceptionHelper.ThrowDimensionMismatchException(nameof(right));
+                ThrowHelper.ThrowDimensionMismatch(nameof(right));
             // With a zero factor the result is a writable copy of this vector.
             if (Operations<T>.IsZero(factor))
                 return this.CopyToOrClone(result, Extreme.Mathematics.LinearAlgebra.CloningMethod.AllElementsWritable);
@@ -891,7 +891,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 throw new ArgumentNullException(nameof(vector));
             // Lengths must match before the conjugate dot product is computed.
             if (this.Length != vector.Length)
-                ExceptionHelper.ThrowDimensionMismatchException(nameof(vector));
+                ThrowHelper.ThrowDimensionMismatch(nameof(vector));
             // Dense operands use the core routine; others use the base implementation.
             DenseVector<T> temp = vector as DenseVector<T>;
             if (!object.ReferenceEquals(temp, null))
@@ -914,7 +914,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 throw new ArgumentNullException(nameof(vector));
             // Lengths must match before the dot product is computed.
             if (this.Length != vector.Length)
-                ExceptionHelper.ThrowDimensionMismatchException(nameof(vector));
+                ThrowHelper.ThrowDimensionMismatch(nameof(vector));
             // Dense operands use the core routine; others use the base implementation.
             DenseVector<T> temp = vector as DenseVector<T>;
             if (!object.ReferenceEquals(temp, null))
@@ -960,7 +960,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             {
                 // A dense result must have the same length as this vector.
                 if(this.Length != result.Length)
-                    ExceptionHelper.ThrowDimensionMismatchException(nameof(result));
+                    ThrowHelper.ThrowDimensionMismatch(nameof(result));
             }
 
             CoreImplementations<T>.VectorFunctions.SubtractFrom(this.Length, left, storage, resultDense.Storage);
@@ -1114,7 +1114,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             {
                 // A dense result must have the same length as this vector.
                 if(this.Length != result.Length)
-                    ExceptionHelper.ThrowDimensionMismatchException(nameof(result));
+                    ThrowHelper.ThrowDimensionMismatch(nameof(result));
             }
             CoreImplementations<T>.VectorFunctions.Exp(this.Length, this.storage, resultDense.Storage);
             return resultDense;
@@ -1135,7 +1135,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             else
             {
                 if(this.Length != result.Length)
-                    ExceptionHelper.ThrowDimensionMismatchException(nameof(result));
+                    ThrowHelper.ThrowDimensionMismatch(nameof(result));
             }
             CoreImplementations<T>.VectorFunctions.Log(this.Length, this.storage, resultDense.Storage);
             return resultDense;
@@ -1156,7 +1156,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             else
             {
                 if(this.Length != result.Length)
-                    ExceptionHelper.ThrowDimensionMismatchException(nameof(result));
+                    ThrowHelper.ThrowDimensionMismatch(nameof(result));
             }
             CoreImplementations<T>.VectorFunctions.Sqrt(this.Length, this.storage, resultDense.Storage);
             return resultDense;
@@ -1177,7 +1177,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             else
             {
                 if(this.Length != result.Length)
-                    ExceptionHelper.ThrowDimensionMismatchException(nameof(result));
+                    ThrowHelper.ThrowDimensionMismatch(nameof(result));
             }
             CoreImplementations<T>.VectorFunctions.Abs(this.Length, this.storage, resultDense.Storage);
             return resultDense;
@@ -1198,7 +1198,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             else
             {
                 if(this.Length != result.Length)
-                    ExceptionHelper.ThrowDimensionMismatchException(nameof(result));
+                    ThrowHelper.ThrowDimensionMismatch(nameof(result));
             }
             CoreImplementations<T>.VectorFunctions.Ceiling(this.Length, this.storage, resultDense.Storage);
             return resultDense;
@@ -1219,7 +1219,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             else
             {
                 if(this.Length != result.Length)
-                    ExceptionHelper.ThrowDimensionMismatchException(nameof(result));
+                    ThrowHelper.ThrowDimensionMismatch(nameof(result));
             }
             CoreImplementations<T>.VectorFunctions.Floor(this.Length, this.storage, resultDense.Storage);
             return resultDense;
@@ -1240,7 +1240,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             else
             {
                 if(this.Length != result.Length)
-                    ExceptionHelper.ThrowDimensionMismatchException(nameof(result));
+                    ThrowHelper.ThrowDimensionMismatch(nameof(result));
             }
             CoreImplementations<T>.VectorFunctions.Sin(this.Length, this.storage, resultDense.Storage);
             return resultDense;
@@ -1261,7 +1261,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             else
             {
                 if(this.Length != result.Length)
-                    ExceptionHelper.ThrowDimensionMismatchException(nameof(result));
+                    ThrowHelper.ThrowDimensionMismatch(nameof(result));
             }
             CoreImplementations<T>.VectorFunctions.Cos(this.Length, this.storage, resultDense.Storage);
             return resultDense;
@@ -1282,7 +1282,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             else
             {
                 if(this.Length != result.Length)
-                    ExceptionHelper.ThrowDimensionMismatchException(nameof(result));
+                    ThrowHelper.ThrowDimensionMismatch(nameof(result));
             }
             CoreImplementations<T>.VectorFunctions.Tan(this.Length, this.storage, resultDense.Storage);
             return resultDense;
@@ -1303,7 +1303,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             else
             {
                 if(this.Length != result.Length)
-                    ExceptionHelper.ThrowDimensionMismatchException(nameof(result));
+                    ThrowHelper.ThrowDimensionMismatch(nameof(result));
             }
             CoreImplementations<T>.VectorFunctions.Asin(this.Length, this.storage, resultDense.Storage);
             return resultDense;
@@ -1324,7 +1324,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             else
             {
                 if(this.Length != result.Length)
-                    ExceptionHelper.ThrowDimensionMismatchException(nameof(result));
+                    ThrowHelper.ThrowDimensionMismatch(nameof(result));
             }
             CoreImplementations<T>.VectorFunctions.Acos(this.Length, this.storage, resultDense.Storage);
             return resultDense;
@@ -1345,7 +1345,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             else
             {
                 if(this.Length != result.Length)
-                    ExceptionHelper.ThrowDimensionMismatchException(nameof(result));
+                    ThrowHelper.ThrowDimensionMismatch(nameof(result));
             }
             CoreImplementations<T>.VectorFunctions.Atan(this.Length, this.storage, resultDense.Storage);
             return resultDense;
@@ -1366,7 +1366,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             else
             {
                 if(this.Length != result.Length)
-                    ExceptionHelper.ThrowDimensionMismatchException(nameof(result));
+                    ThrowHelper.ThrowDimensionMismatch(nameof(result));
             }
             CoreImplementations<T>.VectorFunctions.Sinh(this.Length, this.storage, resultDense.Storage);
             return resultDense;
@@ -1387,7 +1387,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             else
             {
                 if(this.Length != result.Length)
-                    ExceptionHelper.ThrowDimensionMismatchException(nameof(result));
+                    ThrowHelper.ThrowDimensionMismatch(nameof(result));
             }
             CoreImplementations<T>.VectorFunctions.Cosh(this.Length, this.storage, resultDense.Storage);
             return resultDense;
@@ -1408,7 +1408,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             else
             {
                 if(this.Length != result.Length)
-                    ExceptionHelper.ThrowDimensionMismatchException(nameof(result));
+                    ThrowHelper.ThrowDimensionMismatch(nameof(result));
             }
             CoreImplementations<T>.VectorFunctions.Tanh(this.Length, this.storage, resultDense.Storage);
             return resultDense;
@@ -1429,7 +1429,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             else
             {
                 if(this.Length != result.Length)
-                    ExceptionHelper.ThrowDimensionMismatchException(nameof(result));
+                    ThrowHelper.ThrowDimensionMismatch(nameof(result));
             }
             CoreImplementations<T>.VectorFunctions.Asinh(this.Length, this.storage, resultDense.Storage);
             return resultDense;
@@ -1450,7 +1450,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             else
             {
                 if(this.Length != result.Length)
-                    ExceptionHelper.ThrowDimensionMismatchException(nameof(result));
+                    ThrowHelper.ThrowDimensionMismatch(nameof(result));
             }
             CoreImplementations<T>.VectorFunctions.Acosh(this.Length, this.storage, resultDense.Storage);
             return resultDense;
@@ -1471,7 +1471,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             else
             {
                 if(this.Length != result.Length)
-                    ExceptionHelper.ThrowDimensionMismatchException(nameof(result));
+                    ThrowHelper.ThrowDimensionMismatch(nameof(result));
             }
             CoreImplementations<T>.VectorFunctions.Atanh(this.Length, this.storage, resultDense.Storage);
             return resultDense;

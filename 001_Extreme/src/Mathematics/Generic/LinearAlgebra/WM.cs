@@ -108,7 +108,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             else
             {
                 if (result.Length != rightHandSide.Length)
-                    GY.V("rightHandSide", "result");
+                    ThrowHelper.ThrowDimensionMismatch("rightHandSide", "result");
             }
 
             DenseVector<Complex<A>> resultVector = result.AsDenseVector();
@@ -134,7 +134,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             LinearOperator<Complex<A>>.YF(rightHandSide, "rightHandSide");
 
             if (BaseMatrix.RowCount != rightHandSide.RowCount)
-                throw YU.O("rightHandSide");
+                throw new DimensionMismatchException(DimensionType.Row, "rightHandSide", DimensionType.Row);
 
             Decompose();
 

@@ -118,7 +118,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             else
             {
                 if (result.Length != rightHandSide.Length)
-                    GY.V("rightHandSide", "result");
+                    ThrowHelper.ThrowDimensionMismatch("rightHandSide", "result");
             }
 
             DenseVector<Complex<A>> to = result.AsDenseVector();
@@ -156,9 +156,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             else
             {
                 if (result.RowCount != rightHandSide.RowCount)
-                    throw YU.O("rightHandSide", "result");
+                    throw new DimensionMismatchException(DimensionType.Row, "rightHandSide", DimensionType.Row, "result");
                 if (result.ColumnCount != rightHandSide.ColumnCount)
-                    throw YU.V("rightHandSide", "result");
+                    throw new DimensionMismatchException(DimensionType.Column, "rightHandSide", DimensionType.Column, "result");
             }
 
             DenseMatrix<Complex<A>> to = result.AsDenseMatrix();

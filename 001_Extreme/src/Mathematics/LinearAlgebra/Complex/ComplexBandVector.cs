@@ -436,7 +436,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
       if (ReferenceEquals(array, null))
         throw new ArgumentNullException("array");
       if (Length > array.Length)
-        throw new DimensionMismatchException(DimensionType.Row, "array", Resources.dimensionMismatchNotEnoughElements);
+        throw new DimensionMismatchException(DimensionType.Row, "array", StringResources.GetString("dimensionMismatchNotEnoughElements"));
 
       // Zeros the prefix, copies the band to its own position, then zeros everything after the
       // band up to the array's length, including any positions past Length.

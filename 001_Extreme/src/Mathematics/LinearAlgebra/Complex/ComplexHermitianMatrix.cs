@@ -199,8 +199,8 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
             if (dimension < 0) throw new ArgumentOutOfRangeException("dimension");
             if (startRow < 0 || startRow >= matrix.RowCount) throw new ArgumentOutOfRangeException("startRow");
             if (startColumn < 0 || startColumn >= matrix.ColumnCount) throw new ArgumentOutOfRangeException("startColumn");
-            if (startRow + dimension > matrix.RowCount) throw new ArgumentException(Strings.DimensionMismatchNotEnoughRows);
-            if (startColumn + dimension > matrix.ColumnCount) throw new ArgumentException(Strings.DimensionMismatchNotEnoughColumns);
+            if (startRow + dimension > matrix.RowCount) throw new ArgumentException(StringResources.GetString("dimensionMismatchNotEnoughRows"));
+            if (startColumn + dimension > matrix.ColumnCount) throw new ArgumentException(StringResources.GetString("dimensionMismatchNotEnoughColumns"));
 
             ComplexHermitianMatrix result;
             
@@ -264,8 +264,8 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
             if (dimension < 0) throw new ArgumentOutOfRangeException("dimension");
             if (startRow < 0 || startRow >= matrix.RowCount) throw new ArgumentOutOfRangeException("startRow");
             if (startColumn < 0 || startColumn >= matrix.ColumnCount) throw new ArgumentOutOfRangeException("startColumn");
-            if (startRow + dimension > matrix.RowCount) throw new ArgumentException(Strings.DimensionMismatchNotEnoughRows);
-            if (startColumn + dimension > matrix.ColumnCount) throw new ArgumentException(Strings.DimensionMismatchNotEnoughColumns);
+            if (startRow + dimension > matrix.RowCount) throw new ArgumentException(StringResources.GetString("dimensionMismatchNotEnoughRows"));
+            if (startColumn + dimension > matrix.ColumnCount) throw new ArgumentException(StringResources.GetString("dimensionMismatchNotEnoughColumns"));
 
             // This overload always copies, so any matrix type works. Only the chosen triangle is
             // transferred, and the rest of the new store stays zero.

@@ -145,7 +145,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
    }
    if (BaseMatrix.RowCount != BaseMatrix.ColumnCount)
    {
-    throw ThrowHelper.MatrixNotSquare();
+    throw new MatrixNotSquareException();
    }
    if (BaseMatrix.RowCount != rightHandSide.Length)
    {
@@ -179,11 +179,11 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
    }
    if (BaseMatrix.RowCount != BaseMatrix.ColumnCount)
    {
-    throw ThrowHelper.MatrixNotSquare();
+    throw new MatrixNotSquareException();
    }
    if (BaseMatrix.RowCount != rightHandSide.RowCount)
    {
-    throw ThrowHelper.DimensionMismatch("rightHandSide");
+    throw new DimensionMismatchException(DimensionType.Row, "rightHandSide", DimensionType.Row);
    }
    Decompose();
    if (IsSingular())
@@ -238,7 +238,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
    }
    if (BaseMatrix.RowCount != BaseMatrix.ColumnCount)
    {
-    throw ThrowHelper.MatrixNotSquare();
+    throw new MatrixNotSquareException();
    }
    if (BaseMatrix.RowCount != rightHandSide.Length)
    {
@@ -286,7 +286,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
   {
    if (BaseMatrix.RowCount != BaseMatrix.ColumnCount)
    {
-    throw ThrowHelper.MatrixNotSquare();
+    throw new MatrixNotSquareException();
    }
    // The inverse is obtained by solving against the identity, so a singular matrix throws
    // MatrixSingularException from Solve.
@@ -296,7 +296,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
   {
    if (BaseMatrix.RowCount != BaseMatrix.ColumnCount)
    {
-    throw new DimensionMismatchException(Strings.GetString("matrixNotSquare"));
+    throw new DimensionMismatchException(StringResources.GetString("matrixNotSquare"));
    }
    DoubleComplex result;
    Decompose();

@@ -315,7 +315,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
       if (ReferenceEquals(param, null))
         throw new ArgumentNullException("param");
       if (param.Length < 5)
-        throw Error.MinimumArrayLength("param", 5);
+        throw new DimensionMismatchException(DimensionType.Length, "param");
 
       int flag;
       double u, h11, h21, h12, h22;
