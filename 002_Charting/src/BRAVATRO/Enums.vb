@@ -1,0 +1,620 @@
+Namespace BRAVATRO
+''' <summary>
+''' The program's shared enumerations. _ButtonType members carry their value in the suffix of
+''' their name.
+''' </summary>
+Public Module Enums
+    Public Const _False As Integer = 0
+    Public Const _True As Integer = 1
+
+    Public Enum _ActivateType
+        Inactive = 0
+    End Enum
+
+    Public Enum _ActiveType
+        Active = 0
+    End Enum
+
+    Public Enum _AltHypo
+        NotEqual = 0
+        LessThan = 1
+        GreaterThan = 2
+    End Enum
+
+    Public Enum _AltHypo2
+        TwoSided = 0
+        OneSided = 1
+    End Enum
+
+    Public Enum _AltHypoDirection2
+        TwoSided = 0
+        Up = 1
+        Down = 2
+        UpAndDown = 3
+    End Enum
+
+    Public Enum _Ax
+        L = 0
+        R = 1
+        T = 2
+        B = 3
+    End Enum
+
+    Public Enum _Axis
+        X = 0
+        Y = 1
+    End Enum
+
+    Public Enum _AxisRefUnitType
+        PerVert = 0
+    End Enum
+
+    Public Enum _BarFillDirection
+        Zero = 0
+        Up = 1
+        Down = 2
+    End Enum
+
+    Public Enum _BarLegendPosition
+        TopRight = 0
+    End Enum
+
+    Public Enum _BarOrDot
+        Bar = 0
+        Dot = 1
+    End Enum
+
+    Public Enum _ButtonType
+        TextBoxVarsMultiLine_0 = 0
+        List_1 = 1
+        CheckBox_2 = 2
+        TextBox_3 = 3
+        Combo_4 = 4
+        TextBoxSingleVar_5 = 5
+        Label_6 = 6
+        Spin_7 = 7
+        OldTextBoxPlotStyles_8 = 8
+        OldTextBoxPlotStyles_9 = 9
+        OldTextBoxPlotStyles_10 = 10
+        OldTextBoxPlotStyles_11 = 11
+        OldTextBoxPlotStyles_12 = 12
+        TextBoxSingleVar_13 = 13
+        CheckBoxPicButton_14 = 14
+        TextBox_15 = 15
+        PicBoxSymbols_16 = 16
+        ButtonTickRef_17 = 17
+        PicBoxAxis_18 = 18
+        PicBoxTickGrid_19 = 19
+        PicBoxSingleColor_20 = 20
+        CheckBoxPicButton_21 = 21
+        OldButtonSaveStyle_22 = 22
+        PicBoxLines_23 = 23
+        ButtonTools_24 = 24
+        RadioButton_25 = 25
+        SubHeadingPanel_26 = 26
+        LabelTitle_27 = 27
+        VertSpacer_28 = 28
+        CheckBoxButton_29 = 29
+        TextBoxVarsMultiLine_30 = 30
+        TextBoxSingleVar_31 = 31
+        TextBoxDataBaseName_32 = 32
+        TextBoxScroll_33 = 33
+        PicBoxSingleColorNoButton_34 = 34
+        PicBoxLines_35 = 35
+        HeadingPanel_36 = 36
+        OldShape_37 = 37
+        CheckBoxPicBoxButton_38 = 38
+        PicBoxButton_Blend_39 = 39
+        List_40 = 40
+        Combo_41 = 41
+        List_42 = 42
+        ComboVarSel_43 = 43
+        ComboVarSel_44 = 44
+        Combo_45 = 45
+        ButtonScatterPlot_46 = 46
+        ButtonHistogram_47 = 47
+        ButtonSpreadSheet_48 = 48
+        TextBoxSingleVarOutput_49 = 49
+        ButtonScatterPlotGS_50 = 50
+        Line_51 = 51
+        ButtonScatterPlot3D_52 = 52
+        ButtonSurfacePlot3D_53 = 53
+        ButtonScatterPlotError_54 = 54
+        ButtonLevelPlot_55 = 55
+        Button3DBarChart1_56 = 56
+        Button3DBarChart2_57 = 57
+        ButtonDemingRegPlot_58 = 58
+        ButtonBlandAltman_59 = 59
+        ButtonProbPlot_60 = 60
+        ButtonBoxPlot1_61 = 61
+        ButtonBoxPlot2_62 = 62
+        ButtonDensityPlot1_63 = 63
+        ButtonDensityPlot2_64 = 64
+        ButtonDotPlot1_65 = 65
+        ButtonDotPlot2_66 = 66
+        ButtonErrorBarPlot1_67 = 67
+        ButtonErrorBarPlot2_68 = 68
+        ButtonPercentilePlot1_69 = 69
+        ButtonPercentilePlot2_70 = 70
+        ButtonBarChart1_71 = 71
+        ButtonBarChart2_72 = 72
+        ButtonParetoChart_73 = 73
+        ButtonParallelCoordinateChart_75 = 75
+        ButtonStatisticLineChart_76 = 76
+        ButtonPieChart_77 = 77
+        ButtonContourPlot_78 = 78
+        ButtonLinePlot_79 = 79
+        ButtonRosePlot_80 = 80
+        ButtonHistogram1_81 = 81
+        ButtonHistogram2_82 = 82
+        ButtonDendrogram_83 = 83
+        ButtonForestPlot_84 = 84
+        ButtonQCPlot_85 = 85
+        ButtonMosaicPlot_86 = 86
+        ButtonErrorBarPlot3_87 = 87
+        ButtonRegressionSerial_89 = 89
+        ButtonScatterPlotMR_90 = 90
+        ButtonWireFramePlot_91 = 91
+        ButtonControlChart_92 = 92
+        ButtonGScorePlot_93 = 93
+        ButtonCFPlot_94 = 94
+        ButtonComboPlot1_95 = 95
+        ButtonComboPlot2_96 = 96
+        ButtonAction_97 = 97
+        DateTimeBox_98 = 98
+        TextBoxVarsMultiLineOutput_99 = 99
+        SolveForList_100 = 100
+        Spreadsheet_101 = 101
+        CheckedListBox_102 = 102
+    End Enum
+
+    Public Enum _ChartOrientationType
+        NorthSouth = 0
+        EastWest = 1
+    End Enum
+
+    Public Enum _ContourSubType
+        Plot = 0
+    End Enum
+
+    Public Enum _CustomLabelType
+        Label = 0
+        Value = 1
+        Percent = 2
+    End Enum
+
+    Public Enum _DateFormatCategory
+        None = 0
+        [Date] = 1
+        Time = 2
+        DateTime = 3
+        Custom = 4
+    End Enum
+
+    Public Enum _DefColors
+        None = 0
+    End Enum
+
+    Public Enum _Display
+        Show_3D = 0
+    End Enum
+
+    Public Enum _EBarDirection
+        Both = 0
+        Up = 1
+        Down = 2
+    End Enum
+
+    Public Enum _ErrorBarType
+        SD = 0
+        SE = 1
+        CI = 2
+        Range = 3
+        Percentiles = 4
+    End Enum
+
+    Public Enum _FillType
+        Base = 0
+    End Enum
+
+    Public Enum _ForestSubType
+        Means = 0
+        PropsRD = 1
+        PropsRR = 2
+        PropsOR = 3
+    End Enum
+
+    Public Enum _FormType
+        BarChart3DFrm1 = 0
+        BarChart3DFrm2 = 1
+        BarChartFrm1 = 2
+        BarChartFrm2 = 3
+        BarChartObjFRM1 = 4
+        BarChartObjFRM2 = 5
+        BoxPlotFrm1 = 6
+        BoxPlotFrm2 = 7
+        CFPlotFrm = 8
+        ComboFrm1 = 9
+        ComboFrm2 = 10
+        ContourPlotFrm = 11
+        DemingRegPlotFrm = 12
+        DensityPlotFrm1 = 13
+        DensityPlotFrm2 = 14
+        DotPlotFrm1 = 15
+        DotPlotFrm2 = 16
+        ErrorBarFrm1 = 17
+        ErrorBarFrm2 = 18
+        ForestPlotFrm = 19
+        HistogramFrm = 20
+        HistogramFrm1 = 21
+        HistogramFrm2 = 22
+        HtmlRTF = 23
+        KMPlotFrm = 24
+        MosaicPlotFrm = 25
+        ParetoFrm = 26
+        PercentileFrm1 = 27
+        PercentileFrm2 = 28
+        PieChartFrm = 29
+        ProbPlotFrm = 30
+        QCPlotFrm = 31
+        ScatPlotFrm1 = 32
+        SurfacePlot3DFrm = 33
+        vbPanelForm = 34
+    End Enum
+
+    Public Enum _GLabSymCode
+        GLabSym = 0
+    End Enum
+
+    Public Enum _GradientRangeType
+        MinToMax = 0
+        Actual = 1
+        Custom = 2
+    End Enum
+
+    Public Enum _GraphicsInitType
+        PanelFrmNoData = 0
+        ResetPage = 1
+    End Enum
+
+    Public Enum _GridType
+        None = 0
+        Auto = 1
+    End Enum
+
+    Public Enum _HistoPlotSubType
+        Regular = 0
+    End Enum
+
+    Public Enum _HorizontalAlign
+        Left = 0
+        Right = 1
+    End Enum
+
+    Public Enum _InternalType
+        Numeric = 0
+        Text = 1
+        [Date] = 2
+        TextOrNumeric = 3
+    End Enum
+
+    Public Enum _ItemLoc
+        NotUsed = 0
+        Auto = 1
+        Table = 2
+        Row = 3
+        SubRow = 4
+        Column = 5
+    End Enum
+
+    Public Enum _Justification
+        Left = 0
+        Center = 1
+        Right = 2
+    End Enum
+
+    Public Enum _LabelLayType
+        Hor = 0
+        Vert = 1
+    End Enum
+
+    Public Enum _LabelPosition
+        Left = 0
+        Top = 1
+        Bottom = 2
+        Outside = 3
+    End Enum
+
+    Public Enum _LabelPositionScatter
+        Center = 0
+        Left = 1
+        Right = 2
+        Above = 3
+        Below = 4
+    End Enum
+
+    Public Enum _LegendDisplaySymbols
+        Symbols = 0
+        Squares = 1
+        LabelOnly = 2
+    End Enum
+
+    Public Enum _LegendLabsColorSource
+        SameAsData = 0
+    End Enum
+
+    Public Enum _LegendLabsWidthSource
+        SameAsData = 0
+    End Enum
+
+    Public Enum _LegendPanelsSymText
+        Text = 0
+    End Enum
+
+    Public Enum _LegendSpacingType
+        User = 0
+    End Enum
+
+    Public Enum _LegendSymbolSize
+        Actual = 0
+        Font = 1
+    End Enum
+
+    Public Enum _LegPosOrderable
+        NotSpecified = 0
+        Right_5 = 5
+    End Enum
+
+    Public Enum _LightOffsetType
+        None = 0
+    End Enum
+
+    Public Enum _LineDirection
+        Horizontal = 0
+        Vertical = 1
+        Diagonal = 2
+        Verticle = 1
+    End Enum
+
+    Public Enum _LogBase
+        Ten = 0
+    End Enum
+
+    Public Enum _NumberFormat
+        Value = 0
+        Label = 1
+        Letter = 2
+    End Enum
+
+    Public Enum _NumFormatCategory
+        None = 0
+        Number = 1
+        Currency = 2
+        Percentage = 3
+        Scientific = 4
+        Special = 5
+        Custom = 6
+    End Enum
+
+    Public Enum _ObjectFillChangeAllType
+        Defaults = 0
+        Groups = 1
+        SingleCustom = 2
+    End Enum
+
+    Public Enum _ObjectFormatSource
+        One = 0
+        Group = 1
+        Multiple = 2
+        Axis = 3
+        SingleBase = 4
+    End Enum
+
+    Public Enum _ObjectNumType
+        One = 0
+        Group = 1
+    End Enum
+
+    Public Enum _OnOffType
+        Off = 0
+    End Enum
+
+    Public Enum _OutLineTop
+        Analysis = 0
+        Favorites = 1
+        Graphics = 2
+        Tools = 3
+    End Enum
+
+    Public Enum _ParetoScale
+        Individual = 0
+        Cumulative = 1
+    End Enum
+
+    Public Enum _Plot_Order
+        Axis_Labels = 0
+        Contour_Lines = 1
+        Contour_Value_Labels = 2
+        Data_Symbols = 3
+        Extra_Comments = 4
+        Extra_Symbols = 5
+        Gradient_Fill = 6
+        Horizontal_Grid_Lines = 7
+        Horizontal_Reference_Box = 8
+        Horizontal_Reference_Line = 9
+        Horizontal_Tick_Marks = 10
+        Legend = 11
+        Titles = 12
+        Vertical_Grid_Lines = 13
+        Vertical_Reference_Box = 14
+        Vertical_Reference_Line = 15
+        Vertical_Tick_Marks = 16
+        e1D_Lines = 17
+    End Enum
+
+    Public Enum _PlotLegendSymbolFrom
+        BasePlot = 0
+    End Enum
+
+    Public Enum _PlotSubType
+        AbsResidvsX = 0
+        BoxCoxLambda = 1
+        CurveFitManyGroups = 2
+        DiagonalLine = 3
+        L_Abbe = 4
+        LagPlot = 5
+        ManyGroups = 6
+        ManyGroupsConnected = 7
+        ManyGroupsTrendLine = 8
+        ManyGroupsTrendLineNoLegend = 9
+        MichaelisMenten = 10
+        NonDetects = 11
+        OneGroup = 12
+        OneGroupConnected = 13
+        OneGroupTrendLine = 14
+        PCA = 15
+        RStudentvsX = 16
+        Radial = 17
+        ResidvsRow = 18
+        ResidvsX = 19
+        ResidvsXwLoess = 20
+        ResidvsXwMdlwLoess = 21
+        RidgeReg = 22
+        SerialCorr = 23
+        VIF = 24
+    End Enum
+
+    Public Enum _POrder
+        AxisHRef = 0
+        AxisTickMajorH = 1
+        AxisTickMajorN = 2
+        Bands = 3
+        Curve = 4
+        DotPlot = 5
+        Ext = 6
+        Extra = 7
+        ExtraSym = 8
+        GridLinesHMajor = 9
+        GridLinesNMajor = 10
+        Histo = 11
+        Labels = 12
+        Legend = 13
+        Lines = 14
+        Means = 15
+        Median = 16
+        NumAxisHMajor = 17
+        NumAxisHNumAxisN = 18
+        NumAxisNMajor = 19
+        Text = 20
+        Titles = 21
+    End Enum
+
+    Public Enum _ProbPlotSubType
+        None = 0
+        Normal = 1
+        LogNormal = 2
+        Exponential = 3
+        HalfNormal = 4
+        Uniform = 5
+        Weibull = 6
+        Gamma = 7
+        ChiSquare = 8
+        ManyGroups = 9
+        WithDataLabels = 10
+        FromProcedure = 11
+    End Enum
+
+    Public Enum _ProcDataInputType
+        XYUserEr = 0
+        Summary = 1
+    End Enum
+
+    Public Enum _PtileSegType
+        None = 0
+        Rectangle = 1
+        Diamond = 2
+        TriangleUp = 3
+        TriangleDown = 4
+        TrapezoidUp = 5
+        TrapezoidDown = 6
+    End Enum
+
+    Public Enum _RatioType
+        OneAppOneSale = 0
+        SumAppSumSale = 1
+    End Enum
+
+    Public Enum _SortOrder
+        Ascending = 0
+        Descending = 1
+    End Enum
+
+    Public Enum _SourceType
+        Lines = 0
+        Fills = 1
+    End Enum
+
+    Public Enum _SymbolShapes
+        Invisible = 0
+        Circle = 1
+        Square = 2
+        FilledSquare = 3
+        TriangleUp = 4
+        TriangleDown = 5
+        UpTriangle = 4
+    End Enum
+
+    Public Enum _TableContents
+        NotSet = 0
+        Data = 1
+        Stats = 2
+        DataAndStats = 3
+        Group1 = 4
+        Group2 = 5
+        G1 = 6
+        G2 = 7
+        ErrorNoRow = 8
+        ErrorG1G2Table = 9
+    End Enum
+
+    Public Enum _ToolButton
+        SDMeans = 0
+        StdDev = 1
+        ChiSquare = 2
+        OddsRatio = 3
+        Survival = 4
+    End Enum
+
+    Public Enum _UpDown
+        Up = 0
+        Down = 1
+    End Enum
+
+    Public Enum _UserErrorInputType
+        None = 0
+        Delta = 1
+        ConstantDelta = 2
+        Bounds = 3
+        UpperAndLowerBounds = 4
+    End Enum
+
+    Public Enum _VertHort
+        Vertical = 0
+        Horizontal = 1
+    End Enum
+
+    Public Enum _VertSpacingType
+        Equal = 0
+        Exact = 1
+    End Enum
+
+    Public Enum _WidthSource
+        Actual = 0
+    End Enum
+
+    Public Enum _YesNo
+        No = 0
+        Yes = 1
+    End Enum
+End Module
+End Namespace
