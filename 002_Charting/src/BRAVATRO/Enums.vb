@@ -166,6 +166,13 @@ Public Module Enums
         SolveForList_100 = 100
         Spreadsheet_101 = 101
         CheckedListBox_102 = 102
+        ' Names without the number, as one layout file writes them.
+        TextBoxVarsMultiLine = TextBoxVarsMultiLine_0
+        List = List_1
+        Combo = Combo_4
+        TextBoxSingleVar = TextBoxSingleVar_5
+        TextBoxScroll = TextBoxScroll_33
+        TextBoxSingleVarOutput = TextBoxSingleVarOutput_49
     End Enum
 
     Public Enum _ChartOrientationType
@@ -272,9 +279,15 @@ Public Module Enums
         Custom = 2
     End Enum
 
+    ''' <summary>
+    ''' How a chart's settings were set up: 0 for the procedure panel without data, 1 from a
+    ''' procedure run, 2 when a chart is reopened (its axes are kept, values are not rescaled).
+    ''' </summary>
     Public Enum _GraphicsInitType
         PanelFrmNoData = 0
-        ResetPage = 1
+        Lines = 1
+        ResetPage = 2
+        SameAxis = 2
     End Enum
 
     Public Enum _GridType
@@ -291,6 +304,14 @@ Public Module Enums
         Right = 1
     End Enum
 
+    ''' <summary>
+    ''' Procedure ids, named by their number.
+    ''' </summary>
+    Public Enum ParamKind
+        P164_CrossTab = 164
+        P166_FreqTables = 166
+    End Enum
+
     Public Enum _InternalType
         Numeric = 0
         Text = 1
@@ -299,12 +320,12 @@ Public Module Enums
     End Enum
 
     Public Enum _ItemLoc
-        NotUsed = 0
-        Auto = 1
-        Table = 2
-        Row = 3
-        SubRow = 4
-        Column = 5
+        Auto = 0
+        Row = 1
+        Column = 2
+        SubRow = 3
+        Table = 4
+        NotUsed = 5
     End Enum
 
     Public Enum _Justification
@@ -554,27 +575,36 @@ Public Module Enums
         Fills = 1
     End Enum
 
+    ''' <summary>
+    ''' Shape codes as LineRenderer.SymbolShapeEnum numbers them: -1 draws nothing, -3 is the
+    ''' circle, -4 the square, -6 and -8 the triangles pointing up and down.
+    ''' </summary>
     Public Enum _SymbolShapes
-        Invisible = 0
-        Circle = 1
-        Square = 2
-        FilledSquare = 3
-        TriangleUp = 4
-        TriangleDown = 5
-        UpTriangle = 4
+        Invisible = -1
+        Circle = -3
+        Square = -4
+        FilledSquare = -4
+        TriangleUp = -6
+        UpTriangle = -6
+        TriangleDown = -8
     End Enum
 
+    ''' <summary>
+    ''' What a slot of a data table holds; G1 and G2 are the grouping variables, also called
+    ''' Group1 and Group2.
+    ''' </summary>
     Public Enum _TableContents
         NotSet = 0
         Data = 1
         Stats = 2
         DataAndStats = 3
+        G1 = 4
         Group1 = 4
+        G2 = 5
         Group2 = 5
-        G1 = 6
-        G2 = 7
-        ErrorNoRow = 8
-        ErrorG1G2Table = 9
+        [Error] = 6
+        ErrorNoRow = 7
+        ErrorG1G2Table = 8
     End Enum
 
     Public Enum _ToolButton

@@ -13,7 +13,7 @@ Partial Public NotInheritable Class PanelFrm
 
         Dim pv378 As ResultTypes.ReportOptions
 
-        TableLayout.ResolveTableContents(CType(ProcIdNum, Enums.ProcessId), Records, pv378)
+        TableLayout.ResolveTableContents(CType(ProcIdNum, Enums.ParamKind), Records, pv378)
 
         ' Colour key used throughout: purple for data, green for stats, blue for the first group,
         ' dark orange for the second group, black for unused.

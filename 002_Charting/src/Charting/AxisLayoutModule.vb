@@ -62,7 +62,7 @@ Partial Module AxisLayoutModule
                 ' Any graphics type other than SameAxis counts every present point as in bounds,
                 ' whatever its range check says. It also makes the points get rescaled after the
                 ' axis ranges are fixed.
-                separateAxes = (plotIn.SPL.GraphicsInitType <> GraphicsTypeEnum.SameAxis)
+                separateAxes = (plotIn.SPL.GraphicsInitType <> Enums._GraphicsInitType.SameAxis)
                 '1.COMPUTE MIN/MAX FOR X,Y AND UPPER/LOWER.
                 For lineIndex = 0 To plot.MaxDataIndex
                     ' Only active lines are read. Entries of plotData for inactive lines keep no

@@ -160,7 +160,7 @@ Namespace Charting
             If _totalRowsTwo Then
                 If _groupOneStats.N > 0 And _groupTwoStats.N > 0 Then
                     With _boxPlotInput
-                        .SPL.GraphicsInitType = BRAVATRO.Enums.GraphicsInitializationType.Lines
+                        .SPL.GraphicsInitType = BRAVATRO.Enums._GraphicsInitType.Lines
                         ' The rows for both groups go into one array. i runs on from group one
                         ' into group two. For example, N1 = 5 and N2 = 7 give group one rows 1–5
                         ' and group two rows 6–12.
