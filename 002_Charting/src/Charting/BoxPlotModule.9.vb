@@ -5,7 +5,7 @@ Imports BRAVATRO.Enums
 
 Namespace Charting
 Partial Module BoxPlotModule
-    <Serializable()> Partial Structure DendroDataStructure
+    Partial Structure DendroDataStructure
         Implements ICloneable
     End Structure
     <Serializable()> Structure DendroParmsStructure

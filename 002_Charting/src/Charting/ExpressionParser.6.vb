@@ -7,24 +7,9 @@ Partial Friend NotInheritable Class ExpressionParser
 
 #Region " *** _ROWWISE ***"
 #Region " *** PrivateMembers_ROWWISE ***"
-    Private QueueLimit,
-            TimeoutSeconds,
-            FrameDelay,
-            ShiftAmount,
-            PaddingTop,
-            PaddingLeft,
-            PaddingRight,
-            ChunkSize,
-            ChunkCount,
-            ScanCount,
-            WarningCount,
-            ItemCount As Integer
-    Private AlignmentBytes,
-            AlignmentPadding,
-            TableCount,
-            TableIndex,
-            _searchIndex,
-            FillLevel As Integer
+    ' The other fields used here are declared in ExpressionParser.vb.
+    Private QueueLimit As Integer
+    Private AlignmentBytes As Integer
 
 #End Region
 
