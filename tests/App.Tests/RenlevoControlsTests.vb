@@ -1,0 +1,28 @@
+Imports System.Windows.Forms
+
+Public Class RenlevoControlsTests
+    <Fact>
+    Public Sub SplitButtonDropDownPicksAButton()
+        Using form As New Form()
+            Dim btn As New RENLEVO1.SplitButton With {.Size = New Drawing.Size(56, 36)}
+            form.Controls.Add(btn)
+            form.Show()
+            Dim readied As Integer = 0, picked As Integer = -1
+            ' The owner fills the window when it is about to open, as the forms do.
+            AddHandler btn.GetWindowReady, Sub()
+                                               readied += 1
+                                               btn.ButtonCount = 3
+                                               btn.DDWT.B(2).Text = "second"
+                                           End Sub
+            AddHandler btn.ButtonClicked, Sub(s, e) picked = CType(s, RENLEVO1.SplitButton).SelectedIndex
+            btn.ShowDropDown()
+            Assert.Equal(1, readied)
+            Dim host = CType(btn.popupHelper.Items(0), ToolStripControlHost)
+            Dim second = CType(host.Control.Controls("DDWT_B2"), Button)
+            Assert.Equal("second", second.Text)
+            second.PerformClick()
+            ' B(2) is the second button: SelectedIndex counts from 0.
+            Assert.Equal(1, picked)
+        End Using
+    End Sub
+End Class
