@@ -26,3 +26,13 @@ Public Class RenlevoControlsTests
         End Using
     End Sub
 End Class
+
+Public Class SettingsNumberTests
+    <Fact>
+    Public Sub ToDouble2ReadsPointOrCommaAndEmptyAsZero()
+        Assert.Equal(2.5, Charting.ColorConversion.ToDouble2("2.5"))
+        Assert.Equal(2.5, Charting.ColorConversion.ToDouble2("2,5"))
+        Assert.Equal(-16777216.0, Charting.ColorConversion.ToDouble2(" -16777216 "))
+        Assert.Equal(0.0, Charting.ColorConversion.ToDouble2(""))
+    End Sub
+End Class
