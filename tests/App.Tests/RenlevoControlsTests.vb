@@ -36,3 +36,13 @@ Public Class SettingsNumberTests
         Assert.Equal(0.0, Charting.ColorConversion.ToDouble2(""))
     End Sub
 End Class
+
+Public Class ReportTemplateTests
+    <Fact>
+    Public Sub ReplaceFieldFillsEveryPlaceholderWithValueAndSuffix()
+        Dim footnote As String = "n1=<a>, n2=<b>, again <a>"
+        footnote = Charting.FormatHelpers.ReplaceField(footnote, "<a>", "12", ";")
+        footnote = Charting.FormatHelpers.ReplaceToken(footnote, "<b>", "7", "")
+        Assert.Equal("n1=12;, n2=7, again 12;", footnote)
+    End Sub
+End Class
