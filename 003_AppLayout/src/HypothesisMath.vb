@@ -164,7 +164,7 @@ Friend Module HypothesisMath
                 varianceSum = varianceTerm1 + varianceTerm2
                 degreesOfFreedom = varianceSum / (((varianceTerm1 * varianceTerm1) / (n1 - 1.0#)) + ((varianceTerm2 * varianceTerm2) / (n2 - 1.0#))) * varianceSum
             End If
-            quantile = DistributionFunctions.TInverse(tailAlpha, degreesOfFreedom)
+            quantile = DistributionFunctions.InverseT(tailAlpha, degreesOfFreedom)
         End If
 
         Select Case options.TailType

@@ -1,0 +1,37 @@
+Imports App.Layout
+
+Public Class LayoutUtilitiesTests
+    <Fact>
+    Public Sub NormalAndTFunctionsMatchTables()
+        Assert.Equal(0.975, DistributionFunctions.NormalCdf(1.96), 4)
+        Assert.Equal(-1.6449, DistributionFunctions.NormalInverse(0.05), 4)
+        Assert.Equal(0.95, DistributionFunctions.CumulativeT(1.812, 10), 3)
+        Assert.Equal(2.228, DistributionFunctions.InverseT(0.975, 10), 3)
+        Assert.Equal(12.706, DistributionFunctions.InverseT(0.975, 1), 3)
+        ' With noncentrality 0 the noncentral t is the central one.
+        Assert.Equal(DistributionFunctions.CumulativeT(1.5, 7), DistributionFunctions.NoncentralTCdf(1.5, 7, 0), 9)
+        ' Reference values from integrating Phi(t * Sqrt(V / df) - delta) over the chi-square V.
+        Assert.Equal(0.560401, DistributionFunctions.NoncentralTCdf(2.228, 10, 2), 6)
+        Assert.Equal(0.009388, DistributionFunctions.NoncentralTCdf(-1, 5, 1.5), 6)
+    End Sub
+
+    <Fact>
+    Public Sub BinomialCdfAndItsInverse()
+        Assert.Equal(0.0546875, BinomCDF(2, 10, 0.5, 0), 9)
+        Assert.Equal(2.0, BinomCDFi(0.05, 10, 0.5, 0))
+        ' Finite population: 5 of 10 successes, sample 10 holds all of them.
+        Assert.Equal(0.0, BinomCDF(4, 10, 0.5, 10), 9)
+    End Sub
+
+    <Fact>
+    Public Sub NumericConverterReadsGoodAndBadText()
+        Dim value As Double, errorFlag As Integer
+        NumericConverter.TryParseValue("0.25", value, errorFlag)
+        Assert.Equal(0.25, value)
+        Assert.Equal(0, errorFlag)
+        NumericConverter.TryParseValue("abc", value, errorFlag)
+        Assert.Equal(1, errorFlag)
+        Assert.Equal(12.5, NumericConverter.ParseNumber("12.5xyz"))
+        Assert.Equal(0.0, NumericConverter.ParseNumber(""))
+    End Sub
+End Class
