@@ -35,3 +35,24 @@ Public Class LayoutUtilitiesTests
         Assert.Equal(0.0, NumericConverter.ParseNumber(""))
     End Sub
 End Class
+
+Public Class IniFileTests
+    <Fact>
+    Public Sub WritesAValueAndReadsItBackFromTheFile()
+        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "ini" & Guid.NewGuid().ToString("N"))
+        Dim file As String = IO.Path.Combine(dir, "settings.ini")
+        Try
+            IniFile.Open(file)
+            IniFile.WriteValue(IniFile.IniSections.Dates, "g1", "k1", "45123", True)
+            IniFile.Flush()
+            Assert.True(IO.File.Exists(file))
+            ' Read back from the file, under the other name of the same root.
+            Assert.Equal("45123", IniFile.ReadValue(IniFile.IniSections.Machine, "g1", "k1", "0", 500))
+            Assert.Equal("0", IniFile.ReadValue(IniFile.IniSections.General, "g1", "k1", "0", 500))
+            Assert.Equal("451", IniFile.ReadValue(IniFile.IniSections.Machine, "g1", "k1", "0", 4))
+        Finally
+            IniFile.Flush()
+            If IO.Directory.Exists(dir) Then IO.Directory.Delete(dir, True)
+        End Try
+    End Sub
+End Class
