@@ -105,12 +105,13 @@ Partial Module CalendarState
             SharedState.MarginBottom = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(22468), ResourceStrings.GetString(301901), ResourceStrings.GetString(2002), 500))
             SharedState.TickLength = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(22468), ResourceStrings.GetString(301914), ResourceStrings.GetString(2023), 500))
             SharedState.TickCount = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(22468), ResourceStrings.GetString(301935), ResourceStrings.GetString(2016), 500))
-            ' The slot list is stored as a single text entry. After splitting, fields(1) holds the
-            ' count and fields(2) onward hold the values.
+            ' The slot list is stored as a single text entry, its parts joined by the separator
+            ' LoadFavoritesView writes. After splitting, fields(1) holds the count and fields(2)
+            ' onward hold the values.
             slotText = IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(294600), ResourceStrings.GetString(294621), ResourceStrings.GetString(1976), 500)
             ' The loop below reads up to fields(count + 1) without checking fieldCount, so the
             ' stored text must supply that many values.
-            ColumnParser.SplitFields(fieldCount, slotText, fields)
+            fieldCount = ColumnParser.SplitFields(slotText, ResourceStrings.GetString(33410), fields)
             SharedState.SingleSlot(0) = Val(fields(1))
             ' With a count of 0 or less, the array keeps its current size and its entries above
             ' index 0 are left as they were.

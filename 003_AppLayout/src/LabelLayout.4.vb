@@ -250,7 +250,7 @@ Partial Module LabelLayout
 						If VarType(items(itemNo).V(valueNo)) = VariantType.String Then
 							If InStr(items(itemNo).V(valueNo), delimiter, CompareMethod.Binary) Then
 								' The marker from items(0).V(3) is swapped for a placeholder
-								' before numbering. It comes back as Markers.Delimiter, not as the
+								' before numbering. It comes back as Markers.ListSeparator, not as the
 								' original marker.
 								items(itemNo).V(valueNo) = Replace(items(itemNo).V(valueNo), marker, ResourceStrings.Lookup(320135), 1, -1, CompareMethod.Binary)
 								suffix = 0
@@ -263,7 +263,7 @@ Partial Module LabelLayout
 									End If
 									suffix = suffix + 1
 								Loop While (suffix <= 9)
-								items(itemNo).V(valueNo) = Replace(items(itemNo).V(valueNo), ResourceStrings.Lookup(320135), Markers.Delimiter, 1, -1, CompareMethod.Binary)
+								items(itemNo).V(valueNo) = Replace(items(itemNo).V(valueNo), ResourceStrings.Lookup(320135), Markers.ListSeparator, 1, -1, CompareMethod.Binary)
 							End If
 						End If
 					Next valueNo

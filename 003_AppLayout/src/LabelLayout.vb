@@ -39,7 +39,7 @@ Partial Module LabelLayout
                     Dim blnOK As Boolean = session.Open(FileChecker.AccessMode.Read, filePath, False)
                     ' The leading count is the formatVersion value that WritePanelObjects writes
                     ' (4). It doubles as the number of header values that follow: LevelMode,
-                    ' SourceFileName, VersionTag and the save date land in V(1) to V(4) of entry
+                    ' SourceFileName, the list separator and the save date land in V(1) to V(4) of entry
                     ' 0.
                     FileChecker.ReadItem(session, serviceCount)
                     ReDim panelObjects(0).V(serviceCount)  'Numero di servizi aggiuntivi presenti nel modello
@@ -189,7 +189,7 @@ Partial Module LabelLayout
                 FileChecker.WriteItem(session, formatVersion)
                 FileChecker.WriteItem(session, SharedState.LevelMode)
                 FileChecker.WriteItem(session, SharedState.SourceFileName)
-                FileChecker.WriteItem(session, Markers.VersionTag)
+                FileChecker.WriteItem(session, Markers.ListSeparator)
                 FileChecker.WriteItem(session, Date.Now)
                 FileChecker.WriteItem(session, panelCount)
                 For panelIdx = 1 To panelCount

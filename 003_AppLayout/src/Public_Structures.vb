@@ -173,7 +173,7 @@ End Structure
     Public Ref As Object
     Public SubjectType As Integer                   'under contrast description
     Public UpperLimits As String                   'Stores the interval parameters set by the polychoric parameters dialog
-    Public Var As Markers.ValueType
+    Public Var As Charting.ValueModule.ValueType
     Public VarName As String                       'The name of the variable, used as axis labels etc in reports.
     Public VarLabel As String                      'Describes the variable, may be the same as the VarName, used in the output as the axis label.
     Public Varin As Object
@@ -226,8 +226,8 @@ End Structure
             .SubjectType = SubjectType                   'under contrast description
             .UpperLimits = UpperLimits                  'Stores the interval parameters set by the polychoric parameters dialog
             ' Var is copied through its own Clone. What that copies is defined by
-            ' Markers.ValueType, not here.
-            .Var = CType(Var.Clone, Markers.ValueType)
+            ' Charting.ValueModule.ValueType, not here.
+            .Var = CType(Var.Clone, Charting.ValueModule.ValueType)
             .VarName = VarName                     'The name of the variable, used as axis labels etc in reports.
             .VarLabel = VarLabel                   'Describes the variable, may be the same as the VarName, used in the output as the axis label.
             .Varin = Varin
@@ -1152,7 +1152,7 @@ Public Structure VariableValueType
     Public Kind As Int32
     Public Index As Int32
     Public Target As Object
-    Public Value As Markers.ValueType
+    Public Value As Charting.ValueModule.ValueType
     Public Data As Object
 End Structure
 
@@ -1591,7 +1591,7 @@ Public Structure ValueRecordType
     Public Item5 As Int32
     Public Item6 As Int32
     Public Item7 As Int32
-    Public Value As Markers.ValueType
+    Public Value As Charting.ValueModule.ValueType
 End Structure
 
 ''' <summary>

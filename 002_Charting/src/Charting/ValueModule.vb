@@ -10,7 +10,7 @@ Imports BRAVATRO.EditorFunc
 Imports BRAVATRO.Enums
 
 Namespace Charting
-Partial Module ValueModule
+Partial Public Module ValueModule
     ''' <summary>
     ''' Serializable lets the whole record be serialized, so whatever Value, Missing and ValOrder
     ''' hold must be serializable as well.
