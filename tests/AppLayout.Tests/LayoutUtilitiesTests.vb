@@ -56,3 +56,32 @@ Public Class IniFileTests
         End Try
     End Sub
 End Class
+
+Public Class TemplateItemTests
+    <Fact>
+    Public Sub ItemsReadBackWithTheirTypes()
+        Dim file As String = IO.Path.GetTempFileName()
+        Try
+            Dim session As New DbSession
+            Assert.True(session.Open(FileChecker.AccessMode.Write, file, False))
+            FileChecker.WriteItem(session, 4)
+            FileChecker.WriteItem(session, "a" & vbCrLf & "b\c")
+            FileChecker.WriteItem(session, 0.1)
+            FileChecker.WriteItem(session, PanelTextCodec.Encode("x,y"))
+            session.Close()
+            Dim n As Integer, text As String = "", value As Object = Nothing, encoded As String = ""
+            Assert.True(session.Open(FileChecker.AccessMode.Read, file, False))
+            FileChecker.ReadItem(session, n)
+            FileChecker.ReadItem(session, text)
+            FileChecker.ReadItem(session, value)
+            FileChecker.ReadItem(session, encoded)
+            session.Close()
+            Assert.Equal(4, n)
+            Assert.Equal("a" & vbCrLf & "b\c", text)
+            Assert.Equal(0.1, value)
+            Assert.Equal("x,y", PanelTextCodec.Decode(encoded))
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+End Class
