@@ -1,0 +1,131 @@
+// Stand-in for the grid control library (FarPoint.Win.Spread): Cell, Row and Column views and their
+// collections. They hold no data of their own: they read and write the sheet's stores.
+using System;
+using System.Drawing;
+
+namespace FarPoint.Win.Spread
+{
+    /// <summary>A cell or a block of cells (setting a property sets it on every cell of the block).</summary>
+    public class Cell
+    {
+        readonly SheetView sheet; readonly CellStore store;
+        internal Cell(SheetView sheet, CellStore store, int row, int column) : this(sheet, store, row, column, row, column) { }
+        internal Cell(SheetView sheet, CellStore store, int row, int column, int row2, int column2)
+        { this.sheet = sheet; this.store = store; Row = row; Column = column; Row2 = row2; Column2 = column2; }
+        public int Row { get; }
+        public int Column { get; }
+        public int Row2 { get; }
+        public int Column2 { get; }
+        CellData Data => store.Get(Row, Column);
+        void Each(Action<CellData> set)
+        {
+            for (int r = Row; r <= Row2; r++) for (int c = Column; c <= Column2; c++) set(store.GetOrAdd(r, c));
+            sheet?.owner?.Invalidate();
+        }
+        public object Value
+        {
+            get => Data?.Value;
+            set { if (store == sheet.store) for (int r = Row; r <= Row2; r++) for (int c = Column; c <= Column2; c++) sheet.Set(r, c, value); else Each(d => d.Value = value); }
+        }
+        public string Text { get => SheetView.FormatText(Data?.Value); set => Value = store == sheet.store ? SheetView.ParseText(value) : value; }
+        public string Formula { get => Data?.Formula ?? ""; set => Each(d => d.Formula = value); }
+        public string Note { get => Data?.Note; set => Each(d => d.Note = value); }
+        public object Tag { get => Data?.Tag; set => Each(d => d.Tag = value); }
+        public Font Font { get => Data?.Font; set => Each(d => d.Font = value); }
+        public Color BackColor { get => Data?.BackColor ?? Color.Empty; set => Each(d => d.BackColor = value); }
+        public Color ForeColor { get => Data?.ForeColor ?? Color.Empty; set => Each(d => d.ForeColor = value); }
+        public bool Locked { get => Data?.Locked ?? false; set => Each(d => d.Locked = value); }
+        public bool CanFocus { get => Data?.CanFocus ?? true; set => Each(d => d.CanFocus = value); }
+        public CellHorizontalAlignment HorizontalAlignment { get => Data?.HAlign ?? CellHorizontalAlignment.General; set => Each(d => d.HAlign = value); }
+        public CellVerticalAlignment VerticalAlignment { get => Data?.VAlign ?? CellVerticalAlignment.General; set => Each(d => d.VAlign = value); }
+        public CellType.ICellType CellType { get => Data?.CellType; set => Each(d => d.CellType = value); }
+        public int ColumnSpan { get => Data?.ColumnSpan ?? 1; set => store.GetOrAdd(Row, Column).ColumnSpan = value; }
+        public int RowSpan { get => Data?.RowSpan ?? 1; set => store.GetOrAdd(Row, Column).RowSpan = value; }
+        public void ResetBackColor() => Each(d => d.BackColor = null);
+        public void ResetForeColor() => Each(d => d.ForeColor = null);
+        public void ResetFont() => Each(d => d.Font = null);
+    }
+
+    /// <summary>sheet.Cells(row, column) and sheet.Cells(row, column, row2, column2).</summary>
+    public class Cells
+    {
+        readonly SheetView sheet; readonly CellStore store;
+        internal Cells(SheetView sheet) : this(sheet, sheet.store) { }
+        internal Cells(SheetView sheet, CellStore store) { this.sheet = sheet; this.store = store; }
+        public Cell this[int row, int column] => new Cell(sheet, store, row, column);
+        public Cell this[int row, int column, int row2, int column2] => new Cell(sheet, store, row, column, row2, column2);
+        public Cell Get(int row, int column) => this[row, column];
+    }
+
+    /// <summary>A row of a sheet (or of a header); index -1 is the default row.</summary>
+    public class Row
+    {
+        readonly SheetView sheet; readonly AxisStore data; readonly AxisData def;
+        internal Row(SheetView sheet, int index, AxisStore data = null, AxisData def = null) { this.sheet = sheet; Index = index; this.data = data ?? sheet.rowData; this.def = def; }
+        public int Index { get; }
+        AxisData D => def ?? data.GetOrAdd(Index);
+        AxisData G => def ?? data.Get(Index);
+        void Changed() => sheet?.owner?.Invalidate();
+        public float Height { get => G?.Size ?? (def == null ? sheet.Rows.Default.Height : 20f); set { D.Size = value; Changed(); } }
+        public string Label { get => sheet.RowHeader.Label(0, Index); set => sheet.RowHeader.Cells[Index, 0].Value = value; }
+        public bool Visible { get => G?.Visible ?? true; set { D.Visible = value; Changed(); } }
+        public bool Resizable { get => G?.Resizable ?? true; set => D.Resizable = value; }
+        public bool Locked { get => G?.Locked ?? false; set => D.Locked = value; }
+        public Font Font { get => G?.Font; set { D.Font = value; Changed(); } }
+        public Color BackColor { get => G?.BackColor ?? Color.Empty; set { D.BackColor = value; Changed(); } }
+        public Color ForeColor { get => G?.ForeColor ?? Color.Empty; set { D.ForeColor = value; Changed(); } }
+        public CellHorizontalAlignment HorizontalAlignment { get => G?.HAlign ?? CellHorizontalAlignment.General; set => D.HAlign = value; }
+        public CellVerticalAlignment VerticalAlignment { get => G?.VAlign ?? CellVerticalAlignment.General; set => D.VAlign = value; }
+        public CellType.ICellType CellType { get => G?.CellType; set => D.CellType = value; }
+        public object Tag { get => G?.Tag; set => D.Tag = value; }
+        public void Remove() => sheet.RemoveRows(Index, 1);
+    }
+
+    /// <summary>A column of a sheet (or of a header); index -1 is the default column.</summary>
+    public class Column
+    {
+        readonly SheetView sheet; readonly AxisStore data; readonly AxisData def;
+        internal Column(SheetView sheet, int index, AxisStore data = null, AxisData def = null) { this.sheet = sheet; Index = index; this.data = data ?? sheet.colData; this.def = def; }
+        public int Index { get; }
+        AxisData D => def ?? data.GetOrAdd(Index);
+        AxisData G => def ?? data.Get(Index);
+        void Changed() => sheet?.owner?.Invalidate();
+        public float Width { get => G?.Size ?? (def == null ? sheet.Columns.Default.Width : 60f); set { D.Size = value; Changed(); } }
+        public string Label { get => sheet.ColumnHeader.Label(0, Index); set => sheet.ColumnHeader.Cells[0, Index].Value = value; }
+        public bool Visible { get => G?.Visible ?? true; set { D.Visible = value; Changed(); } }
+        public bool Resizable { get => G?.Resizable ?? true; set => D.Resizable = value; }
+        public bool Locked { get => G?.Locked ?? false; set => D.Locked = value; }
+        public bool AllowAutoSort { get => G?.Sortable ?? false; set => D.Sortable = value; }
+        public Font Font { get => G?.Font; set { D.Font = value; Changed(); } }
+        public Color BackColor { get => G?.BackColor ?? Color.Empty; set { D.BackColor = value; Changed(); } }
+        public Color ForeColor { get => G?.ForeColor ?? Color.Empty; set { D.ForeColor = value; Changed(); } }
+        public CellHorizontalAlignment HorizontalAlignment { get => G?.HAlign ?? CellHorizontalAlignment.General; set => D.HAlign = value; }
+        public CellVerticalAlignment VerticalAlignment { get => G?.VAlign ?? CellVerticalAlignment.General; set => D.VAlign = value; }
+        public CellType.ICellType CellType { get => G?.CellType; set => D.CellType = value; }
+        public object Tag { get => G?.Tag; set => D.Tag = value; }
+        public float GetPreferredWidth() => sheet.GetPreferredColumnWidth(Index);
+        public void Remove() => sheet.RemoveColumns(Index, 1);
+    }
+
+    public class Rows
+    {
+        readonly SheetView sheet; readonly SheetHeader header;
+        internal Rows(SheetView sheet, SheetHeader rowHeader = null) { this.sheet = sheet; header = rowHeader; }
+        public Row this[int index] => new Row(sheet, index, header?.rowData ?? sheet.rowData);
+        public Row Default => new Row(sheet, -1, null, (header?.rowData ?? sheet.rowData).GetOrAdd(-1));
+        public int Count { get => header != null ? header.RowCount : sheet.RowCount; set { if (header != null) header.RowCount = value; else sheet.RowCount = value; } }
+        public void Add(int row, int count) => sheet.AddRows(row, count);
+        public void Remove(int row, int count) => sheet.RemoveRows(row, count);
+    }
+
+    public class Columns
+    {
+        readonly SheetView sheet; readonly SheetHeader header;
+        internal Columns(SheetView sheet, SheetHeader header = null) { this.sheet = sheet; this.header = header; }
+        public Column this[int index] => new Column(sheet, index, header?.colData ?? sheet.colData);
+        public Column Default => new Column(sheet, -1, null, (header?.colData ?? sheet.colData).GetOrAdd(-1));
+        public int Count { get => header != null ? header.ColumnCount : sheet.ColumnCount; set { if (header != null) header.ColumnCount = value; else sheet.ColumnCount = value; } }
+        public void Add(int column, int count) => sheet.AddColumns(column, count);
+        public void Remove(int column, int count) => sheet.RemoveColumns(column, count);
+    }
+}

@@ -1,0 +1,406 @@
+// Stand-in for the grid control library (FarPoint.Win.Spread): FpSpread, a working grid on a WinForms
+// control (draws the active sheet, selects with the mouse and keys, edits cells in a text box), and
+// SpreadView, the view of it that actions receive.
+using System;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Drawing;
+using System.Windows.Forms;
+using FarPoint.Win.Spread.Model;
+using FarPoint.Win.Spread.UndoRedo;
+
+namespace FarPoint.Win.Spread
+{
+    /// <summary>The sheets of a grid.</summary>
+    public class SheetViewCollection : System.Collections.ObjectModel.Collection<SheetView>
+    {
+        readonly FpSpread owner;
+        internal SheetViewCollection(FpSpread owner) { this.owner = owner; }
+        protected override void InsertItem(int index, SheetView item) { item.owner = owner; base.InsertItem(index, item); owner.Invalidate(); }
+        public void AddRange(SheetView[] sheets) { foreach (var s in sheets) Add(s); }
+        public int Count2 => Count;
+    }
+
+    /// <summary>A view of a grid as actions and event handlers see it.</summary>
+    public class SpreadView
+    {
+        internal readonly FpSpread owner;
+        internal SpreadView(FpSpread owner) { this.owner = owner; }
+        public FpSpread Owner => owner;
+        public SheetView GetSheetView() => owner.ActiveSheet;
+        public int GetActiveRowViewportIndex() => 0;
+        public int GetActiveColumnViewportIndex() => 0;
+        public int GetViewportTopRow(int rowViewportIndex) => owner.TopRow;
+        public int GetViewportLeftColumn(int columnViewportIndex) => owner.LeftColumn;
+        public int GetViewportBottomRow(int rowViewportIndex) => owner.TopRow + owner.VisibleRowCount() - 1;
+        public int GetViewportRightColumn(int columnViewportIndex) => owner.LeftColumn + owner.VisibleColumnCount() - 1;
+        public void SetViewportTopRow(int rowViewportIndex, int row) => owner.SetViewportTopRow(rowViewportIndex, row);
+        public void SetViewportLeftColumn(int columnViewportIndex, int column) => owner.SetViewportLeftColumn(columnViewportIndex, column);
+        public void ShowActiveCell(VerticalPosition v, HorizontalPosition h) => owner.ShowActiveCell(v, h);
+        public UndoManager UndoManager => owner.UndoManager;
+        public bool EditMode { get => owner.EditMode; set => owner.EditMode = value; }
+    }
+
+    /// <summary>The grid control.</summary>
+    public class FpSpread : Control, ISupportInitialize
+    {
+        internal int TopRow, LeftColumn;
+        int activeSheetIndex;
+        CellType.GeneralEditor editor;
+        readonly SpreadView view;
+        const int RowHeaderWidth = 40;
+
+        public FpSpread()
+        {
+            SetStyle(ControlStyles.AllPaintingInWmPaint | ControlStyles.OptimizedDoubleBuffer | ControlStyles.Selectable | ControlStyles.UserPaint, true);
+            Sheets = new SheetViewCollection(this);
+            UndoManager = new UndoManager(this);
+            view = new SpreadView(this);
+            editor = new CellType.GeneralEditor { Visible = false, BorderStyle = BorderStyle.FixedSingle };
+            editor.KeyDown += EditorKeyDown;
+            Controls.Add(editor);
+        }
+        public FpSpread(LegacyBehaviors behaviors) : this() { }
+
+        public void BeginInit() { }
+        public void EndInit() { }
+
+        public SheetViewCollection Sheets { get; }
+        public SheetView ActiveSheet
+        {
+            get => Sheets.Count == 0 ? null : Sheets[Math.Min(activeSheetIndex, Sheets.Count - 1)];
+            set { int i = Sheets.IndexOf(value); if (i < 0 && value != null) { Sheets.Add(value); i = Sheets.Count - 1; } if (i >= 0) ActiveSheetIndex = i; }
+        }
+        public int ActiveSheetIndex { get => activeSheetIndex; set { activeSheetIndex = value; TopRow = LeftColumn = 0; Invalidate(); ActiveSheetChanged?.Invoke(this, EventArgs.Empty); } }
+        public UndoManager UndoManager { get; }
+        public bool AllowUndo { get; set; } = true;
+        public bool AllowUserZoom { get; set; } = true;
+        public bool AllowDragDrop { get; set; }
+        public bool AllowDragFill { get; set; }
+        public bool AllowCellOverflow { get; set; }
+        public bool AllowColumnMove { get; set; }
+        public bool AutoClipboard { get; set; } = true;
+        public bool EditModePermanent { get; set; }
+        public bool EditModeReplace { get; set; }
+        public bool MoveActiveOnFocus { get; set; } = true;
+        public bool RetainSelectionBlock { get; set; } = true;
+        public BorderStyle BorderStyle { get; set; } = BorderStyle.Fixed3D;
+        public ClipboardOptions ClipboardOptions { get; set; }
+        public SplitBoxPolicy ColumnSplitBoxPolicy { get; set; }
+        public SplitBoxPolicy RowSplitBoxPolicy { get; set; }
+        public ScrollBarPolicy HorizontalScrollBarPolicy { get; set; }
+        public ScrollBarPolicy VerticalScrollBarPolicy { get; set; }
+        public ScrollBarTrackPolicy ScrollBarTrackPolicy { get; set; }
+        public ScrollTipPolicy ScrollTipPolicy { get; set; }
+        public object FocusRenderer { get; set; }
+        public object InterfaceRenderer { get; set; }
+        public object VerticalScrollBar { get; set; }
+        public object HorizontalScrollBar { get; set; }
+        public object TextTipPolicy { get; set; }
+        public object Skin { get; set; }
+
+        float zoom = 1f;
+        /// <summary>Zoom of the active sheet's cells (1 = 100 %).</summary>
+        public float ZoomFactor { get => zoom; set { zoom = Math.Max(0.1f, Math.Min(4f, value)); Invalidate(); } }
+
+        // ---- events the program handles
+        public event EventHandler ActiveSheetChanged;
+        public event EventHandler<EnterCellEventArgs> EnterCell;
+        public event EventHandler<LeaveCellEventArgs> LeaveCell;
+        public event EventHandler<CellClickEventArgs> CellClick;
+        public event EventHandler<CellClickEventArgs> CellDoubleClick;
+        public event EventHandler<EditorNotifyEventArgs> EditChange;
+        public event EventHandler<EditorNotifyEventArgs> EditModeOn;
+        public event EventHandler<EditorNotifyEventArgs> EditModeOff;
+        public event EventHandler<ChangeEventArgs> Change;
+        public event EventHandler<SelectionChangedEventArgs> SelectionChanged;
+        public event EventHandler<ColumnWidthChangedEventArgs> ColumnWidthChanged;
+        public event EventHandler<ColumnWidthChangingEventArgs> ColumnWidthChanging;
+
+        public Control EditingControl => editor;
+        public bool EditMode
+        {
+            get => editor.Visible;
+            set { if (value) StartEdit(null); else EndEdit(true); }
+        }
+
+        // ---- viewports
+        public int GetViewportTopRow(int rowViewportIndex) => TopRow;
+        public int GetViewportLeftColumn(int columnViewportIndex) => LeftColumn;
+        public int GetViewportTopRow(int rowViewportIndex, int columnViewportIndex) => TopRow;
+        public int GetViewportLeftColumn(int rowViewportIndex, int columnViewportIndex) => LeftColumn;
+        public void SetViewportTopRow(int rowViewportIndex, int row) { TopRow = Math.Max(0, row); Invalidate(); }
+        public void SetViewportLeftColumn(int columnViewportIndex, int column) { LeftColumn = Math.Max(0, column); Invalidate(); }
+        public int GetRowViewportCount() => 1;
+        public int GetColumnViewportCount() => 1;
+        public int GetActiveRowViewportIndex() => 0;
+        public int GetActiveColumnViewportIndex() => 0;
+        public int GetViewportPreferredWidth(int columnViewportIndex) => Width;
+        public int GetViewportPreferredHeight(int rowViewportIndex) => Height;
+        public SpreadView GetRootWorkbook() => view;
+        public void ShowActiveCell(VerticalPosition v, HorizontalPosition h)
+        {
+            var s = ActiveSheet; if (s == null) return;
+            int rows = VisibleRowCount(), cols = VisibleColumnCount();
+            if (s.ActiveRowIndex < TopRow || s.ActiveRowIndex >= TopRow + rows || v != VerticalPosition.Nearest)
+                TopRow = v == VerticalPosition.Center ? s.ActiveRowIndex - rows / 2 : v == VerticalPosition.Bottom ? s.ActiveRowIndex - rows + 1 : s.ActiveRowIndex < TopRow || v == VerticalPosition.Top ? s.ActiveRowIndex : s.ActiveRowIndex - rows + 1;
+            if (s.ActiveColumnIndex < LeftColumn || s.ActiveColumnIndex >= LeftColumn + cols || h != HorizontalPosition.Nearest)
+                LeftColumn = h == HorizontalPosition.Center ? s.ActiveColumnIndex - cols / 2 : h == HorizontalPosition.Right ? s.ActiveColumnIndex - cols + 1 : s.ActiveColumnIndex < LeftColumn || h == HorizontalPosition.Left ? s.ActiveColumnIndex : s.ActiveColumnIndex - cols + 1;
+            TopRow = Math.Max(0, TopRow); LeftColumn = Math.Max(0, LeftColumn); Invalidate();
+        }
+        public void ShowRow(int rowViewportIndex, int row, VerticalPosition v) { TopRow = Math.Max(0, row); Invalidate(); }
+        public void ShowColumn(int columnViewportIndex, int column, HorizontalPosition h) { LeftColumn = Math.Max(0, column); Invalidate(); }
+        public void ShowCell(int rowViewportIndex, int columnViewportIndex, int row, int column, VerticalPosition v, HorizontalPosition h) { TopRow = Math.Max(0, row); LeftColumn = Math.Max(0, column); Invalidate(); }
+
+        // ---- input and action maps
+        readonly Dictionary<InputMapMode, InputMap> inputMaps = new Dictionary<InputMapMode, InputMap>();
+        ActionMap actionMap = new ActionMap();
+        public InputMap GetInputMap(InputMapMode mode) { if (!inputMaps.TryGetValue(mode, out var m)) inputMaps[mode] = m = new InputMap(); return m; }
+        public void SetInputMap(InputMapMode mode, InputMap map) => inputMaps[mode] = map;
+        public ActionMap GetActionMap() => actionMap;
+        public void SetActionMap(ActionMap map) => actionMap = map ?? new ActionMap();
+
+        // ---- clipboard (tab separated text, as other programs use it)
+        public void ClipboardCopy() => ClipboardCopy(ClipboardCopyOptions.All);
+        public void ClipboardCopy(ClipboardCopyOptions options)
+        {
+            var s = ActiveSheet; if (s == null) return;
+            var r = SelectedBlock(s); var sb = new System.Text.StringBuilder();
+            for (int i = 0; i < r.RowCount; i++) { for (int j = 0; j < r.ColumnCount; j++) { if (j > 0) sb.Append('\t'); sb.Append(s.GetText(r.Row + i, r.Column + j)); } sb.Append("\r\n"); }
+            try { Clipboard.SetText(sb.ToString()); } catch (Exception) { }
+        }
+        public void ClipboardCut() { ClipboardCopy(); var s = ActiveSheet; if (s == null) return; var r = SelectedBlock(s); s.ClearRange(r.Row, r.Column, r.RowCount, r.ColumnCount, true); }
+        public void ClipboardPaste() => ClipboardPaste(ClipboardPasteOptions.All);
+        public void ClipboardPaste(ClipboardPasteOptions options)
+        {
+            var s = ActiveSheet; if (s == null) return; string text;
+            try { text = Clipboard.GetText(); } catch (Exception) { return; }
+            if (string.IsNullOrEmpty(text)) return;
+            var lines = text.Replace("\r\n", "\n").TrimEnd('\n').Split('\n');
+            for (int i = 0; i < lines.Length; i++) { var f = lines[i].Split('\t'); for (int j = 0; j < f.Length; j++) s.SetText(s.ActiveRowIndex + i, s.ActiveColumnIndex + j, f[j]); }
+        }
+        internal static CellRange SelectedBlock(SheetView s)
+        {
+            var r = s.SelectionCount > 0 ? s.GetSelection(s.SelectionCount - 1) : new CellRange(s.ActiveRowIndex, s.ActiveColumnIndex, 1, 1);
+            int row = r.Row < 0 ? 0 : r.Row, col = r.Column < 0 ? 0 : r.Column;
+            return new CellRange(row, col, r.Row < 0 ? s.NonEmptyRowCount : r.RowCount, r.Column < 0 ? s.NonEmptyColumnCount : r.ColumnCount);
+        }
+
+        // ---- hit testing and cell rectangles
+        internal int RowH(SheetView s, int r) => (int)(s.GetRowHeight(r) * zoom);
+        internal int ColW(SheetView s, int c) => (int)(s.GetColumnWidth(c) * zoom);
+        int HeaderH(SheetView s) => s.ColumnHeader.Visible ? (int)(20 * zoom) * Math.Max(1, s.ColumnHeader.RowCount) : 0;
+        int HeaderW(SheetView s) => s.RowHeader.Visible ? (int)(RowHeaderWidth * zoom) * Math.Max(1, s.RowHeader.ColumnCount) : 0;
+        internal int VisibleRowCount() { var s = ActiveSheet; if (s == null) return 0; int y = HeaderH(s), n = 0; for (int r = TopRow; r < s.RowCount && y < Height; r++, n++) y += RowH(s, r); return Math.Max(1, n); }
+        internal int VisibleColumnCount() { var s = ActiveSheet; if (s == null) return 0; int x = HeaderW(s), n = 0; for (int c = LeftColumn; c < s.ColumnCount && x < Width; c++, n++) x += ColW(s, c); return Math.Max(1, n); }
+        public Rectangle GetCellRectangle(int rowViewportIndex, int columnViewportIndex, int row, int column)
+        {
+            var s = ActiveSheet; if (s == null) return Rectangle.Empty;
+            int x = HeaderW(s), y = HeaderH(s);
+            for (int c = LeftColumn; c < column; c++) x += ColW(s, c);
+            for (int r = TopRow; r < row; r++) y += RowH(s, r);
+            return new Rectangle(x, y, ColW(s, column), RowH(s, row));
+        }
+        public HitTestInformation HitTest(int x, int y)
+        {
+            var s = ActiveSheet; var h = new HitTestInformation(); if (s == null) return h;
+            int hw = HeaderW(s), hh = HeaderH(s), row = -1, col = -1;
+            for (int c = LeftColumn, cx = hw; c < s.ColumnCount && cx <= x; c++) { if (x < cx + ColW(s, c)) col = c; cx += ColW(s, c); }
+            for (int r = TopRow, ry = hh; r < s.RowCount && ry <= y; r++) { if (y < ry + RowH(s, r)) row = r; ry += RowH(s, r); }
+            if (x < hw && y < hh) h.Type = HitTestType.Corner;
+            else if (y < hh) { h.Type = HitTestType.ColumnHeader; h.HeaderInfo = new HeaderHitTestInformation(-1, col); }
+            else if (x < hw) { h.Type = HitTestType.RowHeader; h.HeaderInfo = new HeaderHitTestInformation(row, -1); }
+            else if (row >= 0 && col >= 0) { h.Type = HitTestType.Viewport; h.ViewportInfo = new ViewportHitTestInformation(row, col); }
+            return h;
+        }
+
+        // ---- drawing
+        protected override void OnPaint(PaintEventArgs e)
+        {
+            var g = e.Graphics; var s = ActiveSheet;
+            g.Clear(s?.GrayAreaBackColor ?? SystemColors.ControlDark);
+            if (s == null) return;
+            using (var font = new Font(Font.FontFamily, Math.Max(4f, Font.Size * zoom)))
+            using (var grid = new Pen(Color.LightGray))
+            {
+                int hw = HeaderW(s), hh = HeaderH(s);
+                var sf = new StringFormat { LineAlignment = StringAlignment.Center, Trimming = StringTrimming.Character, FormatFlags = StringFormatFlags.NoWrap };
+                int y = hh;
+                for (int r = TopRow; r < s.RowCount && y < Height; r++)
+                {
+                    int h = RowH(s, r); if (!s.GetRowVisible(r)) continue;
+                    int x = hw;
+                    for (int c = LeftColumn; c < s.ColumnCount && x < Width; c++)
+                    {
+                        int w = ColW(s, c); if (!s.GetColumnVisible(c)) continue;
+                        var rc = new Rectangle(x, y, w, h); var cell = s.store.Get(r, c);
+                        var back = cell?.BackColor ?? s.rowData.Get(r)?.BackColor ?? s.colData.Get(c)?.BackColor ?? s.DefaultStyle.BackColor;
+                        if (s.IsSelected(r, c)) back = ControlPaint.Dark(back, 0.05f);
+                        using (var b = new SolidBrush(back)) g.FillRectangle(b, rc);
+                        g.DrawRectangle(grid, rc);
+                        var text = SheetView.FormatText(cell?.Value);
+                        if (text.Length > 0)
+                        {
+                            var al = cell?.HAlign ?? s.colData.Get(c)?.HAlign ?? CellHorizontalAlignment.General;
+                            sf.Alignment = al == CellHorizontalAlignment.Center ? StringAlignment.Center : al == CellHorizontalAlignment.Right || (al == CellHorizontalAlignment.General && cell?.Value is double) ? StringAlignment.Far : StringAlignment.Near;
+                            using (var b = new SolidBrush(cell?.ForeColor ?? s.colData.Get(c)?.ForeColor ?? s.DefaultStyle.ForeColor))
+                                g.DrawString(text, cell?.Font ?? font, b, rc, sf);
+                        }
+                        if (r == s.ActiveRowIndex && c == s.ActiveColumnIndex) { var f = rc; f.Inflate(-1, -1); using (var p = new Pen(Color.Black, 2)) g.DrawRectangle(p, f); }
+                        x += w;
+                    }
+                    y += h;
+                }
+                sf.Alignment = StringAlignment.Center;
+                if (hh > 0)
+                {
+                    int x = hw;
+                    for (int c = LeftColumn; c < s.ColumnCount && x < Width; c++)
+                    {
+                        int w = ColW(s, c); if (!s.GetColumnVisible(c)) continue;
+                        var rc = new Rectangle(x, 0, w, hh); g.FillRectangle(SystemBrushes.Control, rc); g.DrawRectangle(SystemPens.ControlDark, rc);
+                        g.DrawString(s.ColumnHeader.Label(0, c), font, SystemBrushes.ControlText, rc, sf); x += w;
+                    }
+                }
+                if (hw > 0)
+                {
+                    y = hh;
+                    for (int r = TopRow; r < s.RowCount && y < Height; r++)
+                    {
+                        int h = RowH(s, r); if (!s.GetRowVisible(r)) continue;
+                        var rc = new Rectangle(0, y, hw, h); g.FillRectangle(SystemBrushes.Control, rc); g.DrawRectangle(SystemPens.ControlDark, rc);
+                        g.DrawString(s.RowHeader.Label(r, 0), font, SystemBrushes.ControlText, rc, sf); y += h;
+                    }
+                }
+            }
+        }
+
+        // ---- mouse and keys
+        protected override void OnMouseDown(MouseEventArgs e)
+        {
+            base.OnMouseDown(e); Focus(); EndEdit(true);
+            var s = ActiveSheet; if (s == null) return;
+            var h = HitTest(e.X, e.Y);
+            if (h.Type == HitTestType.Viewport) MoveTo(h.ViewportInfo.Row, h.ViewportInfo.Column, (ModifierKeys & Keys.Shift) != 0);
+            else if (h.Type == HitTestType.ColumnHeader && h.HeaderInfo.Column >= 0) { s.SetActiveCell(0, h.HeaderInfo.Column); s.AddSelection(-1, h.HeaderInfo.Column, -1, 1); OnSelectionChanged(s); }
+            else if (h.Type == HitTestType.RowHeader && h.HeaderInfo.Row >= 0) { s.SetActiveCell(h.HeaderInfo.Row, 0); s.AddSelection(h.HeaderInfo.Row, -1, 1, -1); OnSelectionChanged(s); }
+            if (h.Type == HitTestType.Viewport || h.Type == HitTestType.ColumnHeader || h.Type == HitTestType.RowHeader)
+            {
+                int row = h.Type == HitTestType.Viewport ? h.ViewportInfo.Row : h.HeaderInfo?.Row ?? -1, col = h.Type == HitTestType.Viewport ? h.ViewportInfo.Column : h.HeaderInfo?.Column ?? -1;
+                var args = new CellClickEventArgs(view, row, col, e.X, e.Y, e.Button, h.Type == HitTestType.ColumnHeader, h.Type == HitTestType.RowHeader);
+                if (e.Clicks > 1) CellDoubleClick?.Invoke(this, args); else CellClick?.Invoke(this, args);
+                if (e.Clicks > 1 && h.Type == HitTestType.Viewport) StartEdit(null);
+            }
+        }
+        protected override void OnMouseWheel(MouseEventArgs e)
+        {
+            base.OnMouseWheel(e);
+            if ((ModifierKeys & Keys.Control) != 0 && AllowUserZoom) ZoomFactor += e.Delta > 0 ? 0.1f : -0.1f;
+            else { TopRow = Math.Max(0, TopRow - Math.Sign(e.Delta) * 3); Invalidate(); }
+        }
+        protected override bool IsInputKey(Keys keyData) => true;
+        protected override void OnKeyDown(KeyEventArgs e)
+        {
+            base.OnKeyDown(e); if (e.Handled) return;
+            var s = ActiveSheet; if (s == null) return;
+            if (RunMappedAction(new Keystroke(e.KeyCode, e.Modifiers))) { e.Handled = true; return; }
+            bool shift = e.Shift; int r = s.ActiveRowIndex, c = s.ActiveColumnIndex;
+            switch (e.KeyCode)
+            {
+                case Keys.Up: MoveTo(r - 1, c, shift); break;
+                case Keys.Down: case Keys.Enter: MoveTo(r + 1, c, shift); break;
+                case Keys.Left: MoveTo(r, c - 1, shift); break;
+                case Keys.Right: case Keys.Tab: MoveTo(r, c + 1, shift); break;
+                case Keys.PageDown: MoveTo(r + VisibleRowCount(), c, shift); break;
+                case Keys.PageUp: MoveTo(r - VisibleRowCount(), c, shift); break;
+                case Keys.F2: StartEdit(null); break;
+                case Keys.Delete: { var b = SelectedBlock(s); s.ClearRange(b.Row, b.Column, b.RowCount, b.ColumnCount, true); break; }
+                default: return;
+            }
+            e.Handled = true;
+        }
+        protected override void OnKeyPress(KeyPressEventArgs e)
+        {
+            base.OnKeyPress(e);
+            if (!e.Handled && !char.IsControl(e.KeyChar) && ActiveSheet != null) { StartEdit(e.KeyChar.ToString()); e.Handled = true; }
+        }
+        internal bool RunMappedAction(Keystroke key)
+        {
+            foreach (var mode in new[] { InputMapMode.WhenFocused, InputMapMode.WhenAncestorOfFocused })
+                if (inputMaps.TryGetValue(mode, out var m))
+                {
+                    var name = m.Get(key); if (name == null) continue;
+                    var a = actionMap.Get(name); if (a == null) return SpreadActions.None.Equals(name);
+                    a.PerformAction(view); return true;
+                }
+            return false;
+        }
+        void MoveTo(int row, int column, bool extend)
+        {
+            var s = ActiveSheet; if (s == null || s.RowCount == 0 || s.ColumnCount == 0) return;
+            row = Math.Max(0, Math.Min(s.RowCount - 1, row)); column = Math.Max(0, Math.Min(s.ColumnCount - 1, column));
+            if (extend) { s.ActiveRowIndex = row; s.ActiveColumnIndex = column; s.Models.Selection.ExtendSelection(row, column); }
+            else
+            {
+                var leave = new LeaveCellEventArgs(view, s.ActiveRowIndex, s.ActiveColumnIndex, row, column);
+                LeaveCell?.Invoke(this, leave); if (leave.Cancel) return;
+                s.SetActiveCell(row, column);
+                EnterCell?.Invoke(this, new EnterCellEventArgs(view, row, column));
+            }
+            ShowActiveCell(VerticalPosition.Nearest, HorizontalPosition.Nearest);
+            OnSelectionChanged(s);
+        }
+        void OnSelectionChanged(SheetView s)
+        {
+            var r = s.SelectionCount > 0 ? s.GetSelection(s.SelectionCount - 1) : new CellRange(s.ActiveRowIndex, s.ActiveColumnIndex, 1, 1);
+            SelectionChanged?.Invoke(this, new SelectionChangedEventArgs(view, r)); s.RaiseSelectionChanged(); Invalidate();
+        }
+
+        // ---- editing: a text box over the active cell; on commit the text goes through the undo manager
+        void StartEdit(string first)
+        {
+            var s = ActiveSheet; if (s == null || editor.Visible) return;
+            var cell = s.ActiveCell; if (cell == null || cell.Locked || s.OperationMode == OperationMode.ReadOnly) return;
+            var rc = GetCellRectangle(0, 0, s.ActiveRowIndex, s.ActiveColumnIndex);
+            editor.Bounds = rc; editor.Text = first ?? cell.Text; editor.Visible = true; editor.Focus();
+            editor.SelectionStart = editor.Text.Length;
+            EditModeOn?.Invoke(this, new EditorNotifyEventArgs(view, editor, s.ActiveRowIndex, s.ActiveColumnIndex));
+        }
+        void EndEdit(bool commit)
+        {
+            if (!editor.Visible) return;
+            var s = ActiveSheet; editor.Visible = false;
+            if (commit && s != null)
+            {
+                var action = new CellEditUndoAction(s, s.ActiveRowIndex, s.ActiveColumnIndex, editor.Text);
+                if (AllowUndo) UndoManager.PerformUndoAction(action); else action.PerformUndoAction(view);
+                EditChange?.Invoke(this, new EditorNotifyEventArgs(view, editor, s.ActiveRowIndex, s.ActiveColumnIndex));
+                Change?.Invoke(this, new ChangeEventArgs(view, s.ActiveRowIndex, s.ActiveColumnIndex));
+            }
+            EditModeOff?.Invoke(this, new EditorNotifyEventArgs(view, editor, s?.ActiveRowIndex ?? 0, s?.ActiveColumnIndex ?? 0));
+            Focus();
+        }
+        void EditorKeyDown(object sender, KeyEventArgs e)
+        {
+            if (e.KeyCode == Keys.Escape) { EndEdit(false); e.Handled = true; }
+            else if (e.KeyCode == Keys.Enter || e.KeyCode == Keys.Tab) { EndEdit(true); MoveTo(ActiveSheet.ActiveRowIndex + (e.KeyCode == Keys.Enter ? 1 : 0), ActiveSheet.ActiveColumnIndex + (e.KeyCode == Keys.Tab ? 1 : 0), false); e.Handled = e.SuppressKeyPress = true; }
+        }
+        public void StopCellEditing() => EndEdit(true);
+        public void CancelCellEditing() => EndEdit(false);
+        internal SpreadView View => view;
+    }
+
+    public enum ClipboardCopyOptions { All, AsString, AsStringSkipHidden }
+    public enum LegacyBehaviors { None }
+
+    public class HitTestInformation
+    {
+        public HitTestType Type { get; set; }
+        public ViewportHitTestInformation ViewportInfo { get; set; }
+        public HeaderHitTestInformation HeaderInfo { get; set; }
+        public HeaderHitTestInformation ColumnHeaderInfo => Type == HitTestType.ColumnHeader ? HeaderInfo : null;
+        public HeaderHitTestInformation RowHeaderInfo => Type == HitTestType.RowHeader ? HeaderInfo : null;
+    }
+    public class ViewportHitTestInformation { public ViewportHitTestInformation(int row, int column) { Row = row; Column = column; } public int Row { get; } public int Column { get; } }
+    public class HeaderHitTestInformation { public HeaderHitTestInformation(int row, int column) { Row = row; Column = column; } public int Row { get; } public int Column { get; } }
+}

@@ -1,0 +1,276 @@
+// Stand-in for the grid control library (FarPoint.Win.Spread): one sheet of the grid: cells, rows, columns,
+// headers, the active cell and the selection. Values typed into a cell are stored here and read back.
+using System;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Drawing;
+using FarPoint.Win.Spread.Model;
+
+namespace FarPoint.Win.Spread
+{
+    /// <summary>What a cell, row, column or header keeps besides its value.</summary>
+    internal class CellData
+    {
+        public object Value; public string Formula; public string Note; public object Tag;
+        public Font Font; public Color? BackColor, ForeColor; public bool? Locked; public bool? CanFocus;
+        public CellHorizontalAlignment? HAlign; public CellVerticalAlignment? VAlign;
+        public CellType.ICellType CellType; public int ColumnSpan = 1, RowSpan = 1;
+        public CellData Copy() => (CellData)MemberwiseClone();
+    }
+
+    /// <summary>A grid of CellData that can grow and shift rows/columns.</summary>
+    internal class CellStore
+    {
+        Dictionary<long, CellData> cells = new Dictionary<long, CellData>();
+        static long Key(int r, int c) => ((long)r << 32) | (uint)c;
+        public CellData Get(int r, int c) { cells.TryGetValue(Key(r, c), out var d); return d; }
+        public CellData GetOrAdd(int r, int c) { long k = Key(r, c); if (!cells.TryGetValue(k, out var d)) cells[k] = d = new CellData(); return d; }
+        public void Remove(int r, int c) => cells.Remove(Key(r, c));
+        public IEnumerable<KeyValuePair<(int r, int c), CellData>> All()
+        { foreach (var kv in cells) yield return new KeyValuePair<(int, int), CellData>(((int)(kv.Key >> 32), (int)(uint)kv.Key), kv.Value); }
+        public void Clear() => cells.Clear();
+        /// <summary>Moves every cell through map (r,c) -> (r,c) or null to drop it.</summary>
+        public void Remap(Func<int, int, (int, int)?> map)
+        {
+            var n = new Dictionary<long, CellData>();
+            foreach (var kv in All()) { var t = map(kv.Key.r, kv.Key.c); if (t.HasValue) n[Key(t.Value.Item1, t.Value.Item2)] = kv.Value; }
+            cells = n;
+        }
+    }
+
+    /// <summary>Per-row or per-column settings kept by index.</summary>
+    internal class AxisStore
+    {
+        public Dictionary<int, AxisData> items = new Dictionary<int, AxisData>();
+        public AxisData Get(int i) { items.TryGetValue(i, out var d); return d; }
+        public AxisData GetOrAdd(int i) { if (!items.TryGetValue(i, out var d)) items[i] = d = new AxisData(); return d; }
+        /// <summary>count &gt; 0 inserts count items at at; count &lt; 0 removes -count items from at (index -1, the default, stays).</summary>
+        public void Shift(int at, int count)
+        {
+            var n = new Dictionary<int, AxisData>();
+            foreach (var kv in items)
+            {
+                if (kv.Key < at) n[kv.Key] = kv.Value;
+                else if (count > 0) n[kv.Key + count] = kv.Value;
+                else if (kv.Key >= at - count) n[kv.Key + count] = kv.Value;
+            }
+            items = n;
+        }
+    }
+    internal class AxisData : CellData { public float? Size; public string Label; public bool? Visible; public bool? Resizable; public bool? Sortable; public int? MergePolicy; }
+
+    /// <summary>One sheet of a grid.</summary>
+    [DesignTimeVisible(false), ToolboxItem(false)]
+    public class SheetView : Component, ISupportInitialize
+    {
+        internal readonly CellStore store = new CellStore();
+        internal readonly AxisStore rowData = new AxisStore(), colData = new AxisStore();
+        int rowCount = 500, columnCount = 26;
+        internal FpSpread owner;
+
+        public SheetView() { Models = new SheetModels(this); ColumnHeader = new SheetHeader(this, true); RowHeader = new SheetHeader(this, false); ColumnFooter = new SheetHeader(this, true); ColumnHeader.RowCount = 1; RowHeader.ColumnCount = 1; ColumnFooter.RowCount = 0; }
+        public SheetView(string name) : this() { SheetName = name; }
+
+        public void BeginInit() { }
+        public void EndInit() { }
+        public void Reset() { store.Clear(); rowData.items.Clear(); colData.items.Clear(); Models.Selection.ranges.Clear(); ActiveRowIndex = 0; ActiveColumnIndex = 0; }
+
+        public string SheetName { get; set; } = "Sheet1";
+        public ReferenceStyle ReferenceStyle { get; set; }
+        public Color GrayAreaBackColor { get; set; } = SystemColors.ControlDark;
+        public SheetModels Models { get; }
+        public SheetHeader ColumnHeader { get; }
+        public SheetHeader RowHeader { get; }
+        public SheetHeader ColumnFooter { get; }
+        public StyleInfo DefaultStyle { get; set; } = new StyleInfo();
+        public SelectionBlockOptions SelectionBlockOptions { get; set; } = SelectionBlockOptions.Cells | SelectionBlockOptions.Rows | SelectionBlockOptions.Columns | SelectionBlockOptions.Sheet;
+        public SelectionPolicy SelectionPolicy { get => Models.Selection.SelectionPolicy; set => Models.Selection.SelectionPolicy = value; }
+        public SelectionUnit SelectionUnit { get => Models.Selection.SelectionUnit; set => Models.Selection.SelectionUnit = value; }
+        public OperationMode OperationMode { get; set; }
+        public bool AutoCalculation { get; set; } = true;
+        public bool AutoUpdateNotes { get; set; }
+        public bool Visible { get; set; } = true;
+        public object Tag { get; set; }
+        public FpSpread FpSpread => owner;
+        public bool IsActive => owner != null && owner.ActiveSheet == this;
+
+        public int RowCount { get => rowCount; set { rowCount = Math.Max(0, value); Clamp(); owner?.Invalidate(); } }
+        public int ColumnCount { get => columnCount; set { columnCount = Math.Max(0, value); Clamp(); owner?.Invalidate(); } }
+        void Clamp()
+        {
+            store.Remap((r, c) => r < rowCount && c < columnCount ? (r, c) : ((int, int)?)null);
+            if (ActiveRowIndex >= rowCount) ActiveRowIndex = Math.Max(0, rowCount - 1);
+            if (ActiveColumnIndex >= columnCount) ActiveColumnIndex = Math.Max(0, columnCount - 1);
+        }
+
+        // ---- cells
+        public Cells Cells => new Cells(this);
+        public Rows Rows => new Rows(this);
+        public Columns Columns => new Columns(this);
+
+        public object GetValue(int row, int column) => store.Get(row, column)?.Value;
+        public void SetValue(int row, int column, object value) { Set(row, column, value); }
+        public void SetValue(int row, int column, object value, bool ignoreFormula) { Set(row, column, value); }
+        public string GetText(int row, int column) => FormatText(store.Get(row, column)?.Value);
+        public void SetText(int row, int column, string text) { Set(row, column, ParseText(text)); }
+        public string GetFormula(int row, int column) => store.Get(row, column)?.Formula ?? "";
+        public void SetFormula(int row, int column, string formula) { store.GetOrAdd(row, column).Formula = formula; }
+        public string GetNote(int row, int column) => store.Get(row, column)?.Note;
+        public void SetNote(int row, int column, string note) { store.GetOrAdd(row, column).Note = note; }
+        public object GetTag(int row, int column) => store.Get(row, column)?.Tag;
+        public void SetTag(int row, int column, object tag) { store.GetOrAdd(row, column).Tag = tag; }
+
+        internal void Set(int row, int column, object value)
+        {
+            if (row < 0 || column < 0) return;
+            if (row >= rowCount) RowCount = row + 1;
+            if (column >= columnCount) ColumnCount = column + 1;
+            var d = store.GetOrAdd(row, column); d.Value = value is string s && s.Length == 0 ? null : value;
+            owner?.Invalidate();
+        }
+        internal static string FormatText(object v) => v == null ? "" : v is double d ? d.ToString(System.Globalization.CultureInfo.CurrentCulture) : Convert.ToString(v);
+        /// <summary>Text typed into a general cell: a number is kept as a number, other text as text.</summary>
+        internal static object ParseText(string text)
+        {
+            if (string.IsNullOrEmpty(text)) return null;
+            if (double.TryParse(text, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.CurrentCulture, out double d)) return d;
+            return text;
+        }
+
+        public void ClearRange(int row, int column, int rowCount, int columnCount, bool dataOnly)
+        {
+            int r1 = row < 0 ? 0 : row, c1 = column < 0 ? 0 : column;
+            int r2 = row < 0 ? this.rowCount : row + rowCount, c2 = column < 0 ? this.columnCount : column + columnCount;
+            foreach (var kv in new List<KeyValuePair<(int r, int c), CellData>>(store.All()))
+                if (kv.Key.r >= r1 && kv.Key.r < r2 && kv.Key.c >= c1 && kv.Key.c < c2)
+                { if (dataOnly) { kv.Value.Value = null; kv.Value.Formula = null; } else store.Remove(kv.Key.r, kv.Key.c); }
+            owner?.Invalidate();
+        }
+        public void ClearRange(int row, int column, int rowCount, int columnCount) => ClearRange(row, column, rowCount, columnCount, false);
+
+        /// <summary>Values of a block, [row, column] from (row, column).</summary>
+        public object[,] GetValues(int row, int column, int rowCount, int columnCount)
+        {
+            var a = new object[rowCount, columnCount];
+            for (int r = 0; r < rowCount; r++) for (int c = 0; c < columnCount; c++) a[r, c] = GetValue(row + r, column + c);
+            return a;
+        }
+
+        public int NonEmptyRowCount { get { int n = 0; foreach (var kv in store.All()) if (kv.Value.Value != null || kv.Value.Formula != null) n = Math.Max(n, kv.Key.r + 1); return n; } }
+        public int NonEmptyColumnCount { get { int n = 0; foreach (var kv in store.All()) if (kv.Value.Value != null || kv.Value.Formula != null) n = Math.Max(n, kv.Key.c + 1); return n; } }
+        public int GetLastNonEmptyRow(NonEmptyItemFlag flag) => NonEmptyRowCount - 1;
+        public int GetLastNonEmptyColumn(NonEmptyItemFlag flag) => NonEmptyColumnCount - 1;
+
+        // ---- rows and columns
+        public void AddRows(int row, int count)
+        {
+            if (count <= 0) return;
+            store.Remap((r, c) => r >= row ? (r + count, c) : (r, c)); rowData.Shift(row, count); rowCount += count; owner?.Invalidate();
+        }
+        public void RemoveRows(int row, int count)
+        {
+            if (count <= 0) return;
+            store.Remap((r, c) => r < row ? (r, c) : r >= row + count ? (r - count, c) : ((int, int)?)null); rowData.Shift(row, -count);
+            rowCount = Math.Max(0, rowCount - count); Clamp(); owner?.Invalidate();
+        }
+        public void AddColumns(int column, int count)
+        {
+            if (count <= 0) return;
+            store.Remap((r, c) => c >= column ? (r, c + count) : (r, c)); colData.Shift(column, count); columnCount += count;
+            ColumnHeader.store.Remap((r, c) => c >= column ? (r, c + count) : (r, c)); owner?.Invalidate();
+        }
+        public void RemoveColumns(int column, int count)
+        {
+            if (count <= 0) return;
+            store.Remap((r, c) => c < column ? (r, c) : c >= column + count ? (r, c - count) : ((int, int)?)null); colData.Shift(column, -count);
+            ColumnHeader.store.Remap((r, c) => c < column ? (r, c) : c >= column + count ? (r, c - count) : ((int, int)?)null);
+            columnCount = Math.Max(0, columnCount - count); Clamp(); owner?.Invalidate();
+        }
+        public float GetColumnWidth(int column) => colData.Get(column)?.Size ?? Columns.Default.Width;
+        public void SetColumnWidth(int column, float width) { colData.GetOrAdd(column).Size = width; owner?.Invalidate(); }
+        public float GetRowHeight(int row) => rowData.Get(row)?.Size ?? Rows.Default.Height;
+        public void SetRowHeight(int row, float height) { rowData.GetOrAdd(row).Size = height; owner?.Invalidate(); }
+        public string GetColumnLabel(int row, int column) => ColumnHeader.Cells[row, column].Text;
+        public void SetColumnLabel(int row, int column, string label) => ColumnHeader.Cells[row, column].Text = label;
+        public string GetRowLabel(int row, int column) => RowHeader.Cells[row, column].Text;
+        public void SetRowLabel(int row, int column, string label) => RowHeader.Cells[row, column].Text = label;
+        public bool GetColumnVisible(int column) => colData.Get(column)?.Visible ?? true;
+        public void SetColumnVisible(int column, bool visible) => colData.GetOrAdd(column).Visible = visible;
+        public bool GetRowVisible(int row) => rowData.Get(row)?.Visible ?? true;
+        public void SetRowVisible(int row, bool visible) => rowData.GetOrAdd(row).Visible = visible;
+        public float GetPreferredRowHeight(int row) => Rows.Default.Height;
+        public float GetPreferredColumnWidth(int column) { float w = 20; for (int r = 0; r < NonEmptyRowCount; r++) w = Math.Max(w, GetText(r, column).Length * 7 + 6); return w; }
+
+        // ---- active cell and selection
+        public int ActiveRowIndex { get; set; }
+        public int ActiveColumnIndex { get; set; }
+        public Cell ActiveCell => RowCount > 0 && ColumnCount > 0 ? new Cell(this, store, ActiveRowIndex, ActiveColumnIndex) : null;
+        public Row ActiveRow => new Row(this, ActiveRowIndex);
+        public Column ActiveColumn => new Column(this, ActiveColumnIndex);
+        public void SetActiveCell(int row, int column) { SetActiveCell(row, column, true); }
+        public void SetActiveCell(int row, int column, bool clearSelection)
+        {
+            ActiveRowIndex = Math.Max(0, row); ActiveColumnIndex = Math.Max(0, column);
+            if (clearSelection) Models.Selection.ClearSelection();
+            Models.Selection.anchorRow = ActiveRowIndex; Models.Selection.anchorColumn = ActiveColumnIndex;
+            owner?.Invalidate();
+        }
+        public int SelectionCount => Models.Selection.SelectionCount;
+        public CellRange GetSelection(int index) => Models.Selection.GetSelection(index);
+        public CellRange[] GetSelections() => Models.Selection.GetSelections();
+        public void AddSelection(int row, int column, int rowCount, int columnCount) { Models.Selection.AddSelection(row, column, rowCount, columnCount); owner?.Invalidate(); }
+        public void ClearSelection() { Models.Selection.ClearSelection(); owner?.Invalidate(); }
+        public bool IsSelected(int row, int column) => Models.Selection.IsSelected(row, column);
+
+        public SheetView Clone() { var s = (SheetView)MemberwiseClone(); return s; }
+        public override string ToString() => SheetName;
+
+        // ---- events (raised by the control)
+        public event EventHandler SelectionChanged;
+        internal void RaiseSelectionChanged() => SelectionChanged?.Invoke(this, EventArgs.Empty);
+    }
+
+    public enum NonEmptyItemFlag { Data, Style, Tag, Formula }
+
+    /// <summary>Style defaults of a sheet.</summary>
+    public class StyleInfo
+    {
+        public Font Font { get; set; } = SystemFonts.DefaultFont;
+        public Color ForeColor { get; set; } = SystemColors.WindowText;
+        public Color BackColor { get; set; } = SystemColors.Window;
+        public bool Locked { get; set; }
+        public CellHorizontalAlignment HorizontalAlignment { get; set; }
+        public CellVerticalAlignment VerticalAlignment { get; set; }
+        public CellType.ICellType CellType { get; set; }
+        public object Renderer { get; set; }
+        public string Name { get; set; }
+    }
+
+    /// <summary>Column header, row header or column footer of a sheet: its own cells and sizes.</summary>
+    public class SheetHeader
+    {
+        internal readonly SheetView sheet; readonly bool columnSide;
+        internal readonly CellStore store = new CellStore();
+        internal SheetHeader(SheetView sheet, bool columnSide) { this.sheet = sheet; this.columnSide = columnSide; }
+        public int RowCount { get; set; }
+        public int ColumnCount { get; set; }
+        public bool Visible { get; set; } = true;
+        public HeaderAutoText AutoText { get; set; } = HeaderAutoText.Letters;
+        public int AutoTextIndex { get; set; } = -1;
+        public object DefaultStyle { get; set; }
+        public Color HorizontalGridLine { get; set; }
+        public Color VerticalGridLine { get; set; }
+        public Cells Cells => new Cells(sheet, store);
+        public Rows Rows => new Rows(sheet, rowHeader: this);
+        public Columns Columns => new Columns(sheet, header: this);
+        internal readonly AxisStore rowData = new AxisStore(), colData = new AxisStore();
+        /// <summary>The text shown for the header cell at (row, index).</summary>
+        internal string Label(int row, int index)
+        {
+            var t = SheetView.FormatText(store.Get(row, index)?.Value);
+            if (t.Length > 0 || AutoText == HeaderAutoText.Blank) return t;
+            if (columnSide && AutoText == HeaderAutoText.Letters) { string s = ""; int n = index + 1; while (n > 0) { n--; s = (char)('A' + n % 26) + s; n /= 26; } return s; }
+            return (index + 1).ToString();
+        }
+    }
+}

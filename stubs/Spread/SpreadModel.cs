@@ -1,0 +1,67 @@
+// Stand-in for the grid control library's model namespace (FarPoint.Win.Spread.Model):
+// cell ranges, the selection model and the model enums, written from what the program calls.
+using System;
+using System.Collections.Generic;
+
+namespace FarPoint.Win.Spread.Model
+{
+    /// <summary>A block of cells; -1 as row (or column) means whole columns (or rows).</summary>
+    [Serializable]
+    public class CellRange
+    {
+        public int Row, Column, RowCount, ColumnCount;
+        public CellRange(int row, int column, int rowCount, int columnCount)
+        { Row = row; Column = column; RowCount = rowCount; ColumnCount = columnCount; }
+        public override string ToString() => $"{Row},{Column},{RowCount},{ColumnCount}";
+        public bool Contains(int row, int column) =>
+            (Row == -1 || (row >= Row && row < Row + RowCount)) && (Column == -1 || (column >= Column && column < Column + ColumnCount));
+    }
+
+    public enum ReferenceStyle { A1, R1C1 }
+    public enum SelectionPolicy { Single, Range, MultiRange }
+    public enum SelectionUnit { Cell, Row, Column }
+
+    /// <summary>The sheet's selection: a list of ranges plus an anchor for extending.</summary>
+    public class DefaultSheetSelectionModel
+    {
+        internal readonly List<CellRange> ranges = new List<CellRange>();
+        internal int anchorRow, anchorColumn;
+        public SelectionPolicy SelectionPolicy { get; set; } = SelectionPolicy.MultiRange;
+        public SelectionUnit SelectionUnit { get; set; } = SelectionUnit.Cell;
+        public event EventHandler Changed;
+        void OnChanged() => Changed?.Invoke(this, EventArgs.Empty);
+        public void ClearSelection() { ranges.Clear(); OnChanged(); }
+        public void AddSelection(int row, int column, int rowCount, int columnCount)
+        {
+            if (SelectionPolicy != SelectionPolicy.MultiRange) ranges.Clear();
+            ranges.Add(new CellRange(row, column, rowCount, columnCount)); anchorRow = row; anchorColumn = column; OnChanged();
+        }
+        public void SetSelection(int row, int column, int rowCount, int columnCount)
+        { ranges.Clear(); AddSelection(row, column, rowCount, columnCount); }
+        /// <summary>Extends the last range from its anchor to (row, column).</summary>
+        public void ExtendSelection(int row, int column)
+        {
+            if (ranges.Count == 0) { AddSelection(row, column, 1, 1); return; }
+            var last = ranges[ranges.Count - 1];
+            int r0 = Math.Min(anchorRow, row), c0 = Math.Min(anchorColumn, column);
+            int rc = Math.Abs(row - anchorRow) + 1, cc = Math.Abs(column - anchorColumn) + 1;
+            if (last.Row == -1) { r0 = -1; rc = -1; }
+            if (last.Column == -1) { c0 = -1; cc = -1; }
+            ranges[ranges.Count - 1] = new CellRange(r0, c0, rc, cc); OnChanged();
+        }
+        public int SelectionCount => ranges.Count;
+        public CellRange GetSelection(int index) => index >= 0 && index < ranges.Count ? ranges[index] : null;
+        public CellRange[] GetSelections() => ranges.ToArray();
+        public bool IsSelected(int row, int column) { foreach (var r in ranges) if (r.Contains(row, column)) return true; return false; }
+        public bool IsAnyCellInRowSelected(int row) { foreach (var r in ranges) if (r.Row == -1 || (row >= r.Row && row < r.Row + r.RowCount)) return true; return false; }
+        public bool IsAnyCellInColumnSelected(int column) { foreach (var r in ranges) if (r.Column == -1 || (column >= r.Column && column < r.Column + r.ColumnCount)) return true; return false; }
+    }
+
+    /// <summary>The models of a sheet, as far as the program reaches them.</summary>
+    public class SheetModels
+    {
+        internal SheetModels(SheetView sheet) { Sheet = sheet; }
+        internal readonly SheetView Sheet;
+        public DefaultSheetSelectionModel Selection { get; } = new DefaultSheetSelectionModel();
+    }
+}
