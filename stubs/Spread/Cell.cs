@@ -39,6 +39,9 @@ namespace FarPoint.Win.Spread
         public CellHorizontalAlignment HorizontalAlignment { get => Data?.HAlign ?? CellHorizontalAlignment.General; set => Each(d => d.HAlign = value); }
         public CellVerticalAlignment VerticalAlignment { get => Data?.VAlign ?? CellVerticalAlignment.General; set => Each(d => d.VAlign = value); }
         public CellType.ICellType CellType { get => Data?.CellType; set => Each(d => d.CellType = value); }
+        /// <summary>What draws the cell (header cells: a header renderer).</summary>
+        public object Renderer { get => Data?.Renderer; set => Each(d => d.Renderer = value); }
+        public object Editor { get => Data?.Editor; set => Each(d => d.Editor = value); }
         public int ColumnSpan { get => Data?.ColumnSpan ?? 1; set => store.GetOrAdd(Row, Column).ColumnSpan = value; }
         public int RowSpan { get => Data?.RowSpan ?? 1; set => store.GetOrAdd(Row, Column).RowSpan = value; }
         public void ResetBackColor() => Each(d => d.BackColor = null);
@@ -57,54 +60,76 @@ namespace FarPoint.Win.Spread
         public Cell Get(int row, int column) => this[row, column];
     }
 
-    /// <summary>A row of a sheet (or of a header); index -1 is the default row.</summary>
+    /// <summary>A Row of a sheet (or of a header), or a run of them (index to index2); index -1 is the default Row.
+    /// Setting a property sets it on every Row of the run.</summary>
     public class Row
     {
         readonly SheetView sheet; readonly AxisStore data; readonly AxisData def;
-        internal Row(SheetView sheet, int index, AxisStore data = null, AxisData def = null) { this.sheet = sheet; Index = index; this.data = data ?? sheet.rowData; this.def = def; }
+        internal Row(SheetView sheet, int index, AxisStore data = null, AxisData def = null, int index2 = -2)
+        { this.sheet = sheet; Index = index; Index2 = index2 == -2 ? index : index2; this.data = data ?? sheet.rowData; this.def = def; }
         public int Index { get; }
-        AxisData D => def ?? data.GetOrAdd(Index);
+        public int Index2 { get; }
         AxisData G => def ?? data.Get(Index);
-        void Changed() => sheet?.owner?.Invalidate();
-        public float Height { get => G?.Size ?? (def == null ? sheet.Rows.Default.Height : 20f); set { D.Size = value; Changed(); } }
-        public string Label { get => sheet.RowHeader.Label(0, Index); set => sheet.RowHeader.Cells[Index, 0].Value = value; }
-        public bool Visible { get => G?.Visible ?? true; set { D.Visible = value; Changed(); } }
-        public bool Resizable { get => G?.Resizable ?? true; set => D.Resizable = value; }
-        public bool Locked { get => G?.Locked ?? false; set => D.Locked = value; }
-        public Font Font { get => G?.Font; set { D.Font = value; Changed(); } }
-        public Color BackColor { get => G?.BackColor ?? Color.Empty; set { D.BackColor = value; Changed(); } }
-        public Color ForeColor { get => G?.ForeColor ?? Color.Empty; set { D.ForeColor = value; Changed(); } }
-        public CellHorizontalAlignment HorizontalAlignment { get => G?.HAlign ?? CellHorizontalAlignment.General; set => D.HAlign = value; }
-        public CellVerticalAlignment VerticalAlignment { get => G?.VAlign ?? CellVerticalAlignment.General; set => D.VAlign = value; }
-        public CellType.ICellType CellType { get => G?.CellType; set => D.CellType = value; }
-        public object Tag { get => G?.Tag; set => D.Tag = value; }
-        public void Remove() => sheet.RemoveRows(Index, 1);
+        void Each(Action<AxisData> set)
+        {
+            if (def != null) set(def); else for (int i = Index; i <= Index2; i++) set(data.GetOrAdd(i));
+            sheet?.owner?.Invalidate();
+        }
+        public float Height { get => G?.Size ?? (def == null ? sheet.Rows.Default.Height : 20f); set => Each(d => d.Size = value); }
+        public void ResetHeight() => Each(d => d.Size = null);
+        public string Label { get => sheet.RowHeader.Label(Index, 0); set { for (int i = Index; i <= Index2; i++) sheet.RowHeader.Cells[i, 0].Value = value; } }
+        public bool Visible { get => G?.Visible ?? true; set => Each(d => d.Visible = value); }
+        public bool Resizable { get => G?.Resizable ?? true; set => Each(d => d.Resizable = value); }
+        public bool Locked { get => G?.Locked ?? false; set => Each(d => d.Locked = value); }
+        public Font Font { get => G?.Font; set => Each(d => d.Font = value); }
+        public Color BackColor { get => G?.BackColor ?? Color.Empty; set => Each(d => d.BackColor = value); }
+        public Color ForeColor { get => G?.ForeColor ?? Color.Empty; set => Each(d => d.ForeColor = value); }
+        public void ResetBackColor() => Each(d => d.BackColor = null);
+        public void ResetForeColor() => Each(d => d.ForeColor = null);
+        public CellHorizontalAlignment HorizontalAlignment { get => G?.HAlign ?? CellHorizontalAlignment.General; set => Each(d => d.HAlign = value); }
+        public CellVerticalAlignment VerticalAlignment { get => G?.VAlign ?? CellVerticalAlignment.General; set => Each(d => d.VAlign = value); }
+        public CellType.ICellType CellType { get => G?.CellType; set => Each(d => d.CellType = value); }
+        public object Editor { get => G?.Editor; set => Each(d => d.Editor = value); }
+        public object Renderer { get => G?.Renderer; set => Each(d => d.Renderer = value); }
+        public object Tag { get => G?.Tag; set => Each(d => d.Tag = value); }
+        public void Remove() => sheet.RemoveRows(Index, Index2 - Index + 1);
     }
 
-    /// <summary>A column of a sheet (or of a header); index -1 is the default column.</summary>
+    /// <summary>A Column of a sheet (or of a header), or a run of them (index to index2); index -1 is the default Column.
+    /// Setting a property sets it on every Column of the run.</summary>
     public class Column
     {
         readonly SheetView sheet; readonly AxisStore data; readonly AxisData def;
-        internal Column(SheetView sheet, int index, AxisStore data = null, AxisData def = null) { this.sheet = sheet; Index = index; this.data = data ?? sheet.colData; this.def = def; }
+        internal Column(SheetView sheet, int index, AxisStore data = null, AxisData def = null, int index2 = -2)
+        { this.sheet = sheet; Index = index; Index2 = index2 == -2 ? index : index2; this.data = data ?? sheet.colData; this.def = def; }
         public int Index { get; }
-        AxisData D => def ?? data.GetOrAdd(Index);
+        public int Index2 { get; }
         AxisData G => def ?? data.Get(Index);
-        void Changed() => sheet?.owner?.Invalidate();
-        public float Width { get => G?.Size ?? (def == null ? sheet.Columns.Default.Width : 60f); set { D.Size = value; Changed(); } }
-        public string Label { get => sheet.ColumnHeader.Label(0, Index); set => sheet.ColumnHeader.Cells[0, Index].Value = value; }
-        public bool Visible { get => G?.Visible ?? true; set { D.Visible = value; Changed(); } }
-        public bool Resizable { get => G?.Resizable ?? true; set => D.Resizable = value; }
-        public bool Locked { get => G?.Locked ?? false; set => D.Locked = value; }
-        public bool AllowAutoSort { get => G?.Sortable ?? false; set => D.Sortable = value; }
-        public Font Font { get => G?.Font; set { D.Font = value; Changed(); } }
-        public Color BackColor { get => G?.BackColor ?? Color.Empty; set { D.BackColor = value; Changed(); } }
-        public Color ForeColor { get => G?.ForeColor ?? Color.Empty; set { D.ForeColor = value; Changed(); } }
-        public CellHorizontalAlignment HorizontalAlignment { get => G?.HAlign ?? CellHorizontalAlignment.General; set => D.HAlign = value; }
-        public CellVerticalAlignment VerticalAlignment { get => G?.VAlign ?? CellVerticalAlignment.General; set => D.VAlign = value; }
-        public CellType.ICellType CellType { get => G?.CellType; set => D.CellType = value; }
-        public object Tag { get => G?.Tag; set => D.Tag = value; }
+        void Each(Action<AxisData> set)
+        {
+            if (def != null) set(def); else for (int i = Index; i <= Index2; i++) set(data.GetOrAdd(i));
+            sheet?.owner?.Invalidate();
+        }
+        public float Width { get => G?.Size ?? (def == null ? sheet.Columns.Default.Width : 60f); set => Each(d => d.Size = value); }
+        public void ResetWidth() => Each(d => d.Size = null);
+        public string Label { get => sheet.ColumnHeader.Label(0, Index); set { for (int i = Index; i <= Index2; i++) sheet.ColumnHeader.Cells[0, i].Value = value; } }
+        public bool Visible { get => G?.Visible ?? true; set => Each(d => d.Visible = value); }
+        public bool Resizable { get => G?.Resizable ?? true; set => Each(d => d.Resizable = value); }
+        public bool Locked { get => G?.Locked ?? false; set => Each(d => d.Locked = value); }
+        public Font Font { get => G?.Font; set => Each(d => d.Font = value); }
+        public Color BackColor { get => G?.BackColor ?? Color.Empty; set => Each(d => d.BackColor = value); }
+        public Color ForeColor { get => G?.ForeColor ?? Color.Empty; set => Each(d => d.ForeColor = value); }
+        public void ResetBackColor() => Each(d => d.BackColor = null);
+        public void ResetForeColor() => Each(d => d.ForeColor = null);
+        public CellHorizontalAlignment HorizontalAlignment { get => G?.HAlign ?? CellHorizontalAlignment.General; set => Each(d => d.HAlign = value); }
+        public CellVerticalAlignment VerticalAlignment { get => G?.VAlign ?? CellVerticalAlignment.General; set => Each(d => d.VAlign = value); }
+        public CellType.ICellType CellType { get => G?.CellType; set => Each(d => d.CellType = value); }
+        public object Editor { get => G?.Editor; set => Each(d => d.Editor = value); }
+        public object Renderer { get => G?.Renderer; set => Each(d => d.Renderer = value); }
+        public object Tag { get => G?.Tag; set => Each(d => d.Tag = value); }
+        public void Remove() => sheet.RemoveColumns(Index, Index2 - Index + 1);
+        public bool AllowAutoSort { get => G?.Sortable ?? false; set => Each(d => d.Sortable = value); }
         public float GetPreferredWidth() => sheet.GetPreferredColumnWidth(Index);
-        public void Remove() => sheet.RemoveColumns(Index, 1);
     }
 
     public class Rows
@@ -112,6 +137,8 @@ namespace FarPoint.Win.Spread
         readonly SheetView sheet; readonly SheetHeader header;
         internal Rows(SheetView sheet, SheetHeader rowHeader = null) { this.sheet = sheet; header = rowHeader; }
         public Row this[int index] => new Row(sheet, index, header?.rowData ?? sheet.rowData);
+        public Row this[int index, int index2] => new Row(sheet, index, header?.rowData ?? sheet.rowData, null, index2);
+        public Row Get(int index) => this[index];
         public Row Default => new Row(sheet, -1, null, (header?.rowData ?? sheet.rowData).GetOrAdd(-1));
         public int Count { get => header != null ? header.RowCount : sheet.RowCount; set { if (header != null) header.RowCount = value; else sheet.RowCount = value; } }
         public void Add(int row, int count) => sheet.AddRows(row, count);
@@ -123,6 +150,8 @@ namespace FarPoint.Win.Spread
         readonly SheetView sheet; readonly SheetHeader header;
         internal Columns(SheetView sheet, SheetHeader header = null) { this.sheet = sheet; this.header = header; }
         public Column this[int index] => new Column(sheet, index, header?.colData ?? sheet.colData);
+        public Column this[int index, int index2] => new Column(sheet, index, header?.colData ?? sheet.colData, null, index2);
+        public Column Get(int index) => this[index];
         public Column Default => new Column(sheet, -1, null, (header?.colData ?? sheet.colData).GetOrAdd(-1));
         public int Count { get => header != null ? header.ColumnCount : sheet.ColumnCount; set { if (header != null) header.ColumnCount = value; else sheet.ColumnCount = value; } }
         public void Add(int column, int count) => sheet.AddColumns(column, count);

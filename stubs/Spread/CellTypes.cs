@@ -21,6 +21,7 @@ namespace FarPoint.Win.Spread.CellType
         public object Tag { get; set; }
     }
     public class GeneralCellType : BaseCellType { }
+    public enum EditorValue { Item, Index, ItemData }
     public class TextCellType : BaseCellType
     {
         public override object Parse(string text) => string.IsNullOrEmpty(text) ? null : text;
@@ -41,6 +42,8 @@ namespace FarPoint.Win.Spread.CellType
         public Image Picture { get; set; }
         public ButtonTextAlign TextAlign { get; set; }
         public Color ButtonColor { get; set; } = SystemColors.Control;
+        public int ShadowSize { get; set; } = 1;
+        public TextOrientation TextOrientation { get; set; }
     }
     public class ComboBoxCellType : BaseCellType
     {
@@ -48,12 +51,25 @@ namespace FarPoint.Win.Spread.CellType
         public string[] ItemData { get; set; }
         public bool Editable { get; set; }
         public int MaxDrop { get; set; } = 8;
+        /// <summary>What the cell keeps when an item is picked: its text, its index or its ItemData.</summary>
+        public EditorValue EditorValue { get; set; }
+        public override object Parse(string text)
+        {
+            int i = Array.IndexOf(Items ?? new string[0], text);
+            if (EditorValue == EditorValue.Index) return i >= 0 ? (object)i : null;
+            if (EditorValue == EditorValue.ItemData) return i >= 0 && ItemData != null && i < ItemData.Length ? ItemData[i] : null;
+            return base.Parse(text);
+        }
     }
     public class CheckBoxCellType : BaseCellType
     {
         public string TextTrue { get; set; }
         public string TextFalse { get; set; }
         public bool ThreeState { get; set; }
+        /// <summary>Pictures for the states (unchecked, checked, indeterminate, ... as the caller numbers them).</summary>
+        public Image[] Picture { get; } = new Image[6];
+        public ButtonTextAlign TextAlign { get; set; }
+        public FocusRectangle FocusRectangle { get; set; }
         public override string Format(object value) => value is bool b ? (b ? TextTrue ?? "" : TextFalse ?? "") : base.Format(value);
         public override object Parse(string text) => bool.TryParse(text, out var b) ? (object)b : null;
     }
@@ -115,6 +131,13 @@ namespace FarPoint.Win.Spread
         public int ColEnd { get; set; }
         public int PageStart { get; set; }
         public int PageEnd { get; set; }
+        public bool BestFitCols { get; set; }
+        public bool BestFitRows { get; set; }
+        public bool UseSmartPrint { get; set; }
+        public int SmartPrintPagesTall { get; set; } = 1;
+        public int SmartPrintPagesWide { get; set; } = 1;
+        public int HeaderHeight { get; set; }
+        public int FooterHeight { get; set; }
         public PrintMargin Margin { get; set; } = new PrintMargin();
     }
     public class PrintMargin { public int Top { get; set; } = 50; public int Bottom { get; set; } = 50; public int Left { get; set; } = 50; public int Right { get; set; } = 50; public int Header { get; set; } public int Footer { get; set; } }

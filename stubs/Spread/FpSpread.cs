@@ -37,6 +37,8 @@ namespace FarPoint.Win.Spread
         public void SetViewportTopRow(int rowViewportIndex, int row) => owner.SetViewportTopRow(rowViewportIndex, row);
         public void SetViewportLeftColumn(int columnViewportIndex, int column) => owner.SetViewportLeftColumn(columnViewportIndex, column);
         public void ShowActiveCell(VerticalPosition v, HorizontalPosition h) => owner.ShowActiveCell(v, h);
+        public void ShowRow(int rowViewportIndex, int row, VerticalPosition v) => owner.ShowRow(rowViewportIndex, row, v);
+        public void ShowColumn(int columnViewportIndex, int column, HorizontalPosition h) => owner.ShowColumn(columnViewportIndex, column, h);
         public UndoManager UndoManager => owner.UndoManager;
         public bool EditMode { get => owner.EditMode; set => owner.EditMode = value; }
     }
@@ -99,9 +101,43 @@ namespace FarPoint.Win.Spread
         public object TextTipPolicy { get; set; }
         public object Skin { get; set; }
 
-        float zoom = 1f;
+        float zoom => ActiveSheet?.ZoomFactor ?? 1f;
         /// <summary>Zoom of the active sheet's cells (1 = 100 %).</summary>
-        public float ZoomFactor { get => zoom; set { zoom = Math.Max(0.1f, Math.Min(4f, value)); Invalidate(); } }
+        public float ZoomFactor { get => zoom; set { if (ActiveSheet != null) ActiveSheet.ZoomFactor = value; } }
+        public bool AllowEditOverflow { get; set; }
+        public bool AllowUserFormulas { get; set; }
+        public bool ClipboardPasteToFill { get; set; }
+        public bool EnableCrossSheetReference { get; set; }
+        public bool CellNoteIndicatorVisible { get; set; } = true;
+        public bool ScrollBarMaxAlign { get; set; }
+        public bool ScrollBarShowMax { get; set; } = true;
+        public bool SuspendAnimations { get; set; }
+        public BorderCollapse BorderCollapse { get; set; }
+        public SelectionBlockOptions SelectionBlockOptions { get => ActiveSheet?.SelectionBlockOptions ?? SelectionBlockOptions.Cells; set { foreach (var s in Sheets) s.SelectionBlockOptions = value; } }
+        readonly Dictionary<CursorType, Cursor> cursors = new Dictionary<CursorType, Cursor>();
+        public void SetCursor(CursorType type, Cursor cursor) { cursors[type] = cursor; if (type == CursorType.Normal) Cursor = cursor ?? Cursors.Default; }
+        public Cursor GetCursor(CursorType type) => cursors.TryGetValue(type, out var c) ? c : Cursors.Default;
+        /// <summary>Prints the sheet (as its PrintInfo says) on the default printer.</summary>
+        public void PrintSheet(SheetView sheet)
+        {
+            if (sheet == null) return;
+            using (var doc = new System.Drawing.Printing.PrintDocument())
+            {
+                int row = 0;
+                doc.PrintPage += (o, e) =>
+                {
+                    var f = Font; float y = e.MarginBounds.Top; int rows = sheet.NonEmptyRowCount, cols = sheet.NonEmptyColumnCount;
+                    for (; row < rows && y < e.MarginBounds.Bottom; row++, y += f.GetHeight(e.Graphics) + 2)
+                    {
+                        float x = e.MarginBounds.Left;
+                        for (int c = 0; c < cols; c++) { e.Graphics.DrawString(sheet.GetText(row, c), f, Brushes.Black, new RectangleF(x, y, sheet.GetColumnWidth(c), f.GetHeight(e.Graphics) + 2)); x += sheet.GetColumnWidth(c); }
+                    }
+                    e.HasMorePages = row < rows;
+                };
+                doc.Print();
+            }
+        }
+        public void PrintSheet(int sheetIndex) => PrintSheet(Sheets[sheetIndex]);
 
         // ---- events the program handles
         public event EventHandler ActiveSheetChanged;
@@ -131,11 +167,25 @@ namespace FarPoint.Win.Spread
         public int GetViewportLeftColumn(int rowViewportIndex, int columnViewportIndex) => LeftColumn;
         public void SetViewportTopRow(int rowViewportIndex, int row) { TopRow = Math.Max(0, row); Invalidate(); }
         public void SetViewportLeftColumn(int columnViewportIndex, int column) { LeftColumn = Math.Max(0, column); Invalidate(); }
-        public int GetRowViewportCount() => 1;
-        public int GetColumnViewportCount() => 1;
+        public int GetViewportBottomRow(int rowViewportIndex) => TopRow + VisibleRowCount() - 1;
+        public int GetViewportRightColumn(int columnViewportIndex) => LeftColumn + VisibleColumnCount() - 1;
+        /// <summary>The area of the cells (without headers) of a viewport.</summary>
+        public Rectangle GetViewportRectangle(int rowViewportIndex, int columnViewportIndex)
+        {
+            var s = ActiveSheet; if (s == null) return ClientRectangle;
+            int hw = HeaderW(s), hh = HeaderH(s); return new Rectangle(hw, hh, Math.Max(0, ClientSize.Width - hw), Math.Max(0, ClientSize.Height - hh));
+        }
+        /// <summary>The grid shows one viewport; extra viewports are counted but share it.</summary>
+        int extraColumnViewports, extraRowViewports;
+        public void AddViewport(int rowViewportIndex, int columnViewportIndex) { if (rowViewportIndex == -1) extraColumnViewports++; else extraRowViewports++; }
+        public void RemoveViewport(int rowViewportIndex, int columnViewportIndex) { if (rowViewportIndex == -1) extraColumnViewports = Math.Max(0, extraColumnViewports - 1); else extraRowViewports = Math.Max(0, extraRowViewports - 1); }
+        readonly Dictionary<int, int> preferredWidths = new Dictionary<int, int>();
+        public void SetViewportPreferredWidth(int columnViewportIndex, int width) => preferredWidths[columnViewportIndex] = width;
+        public int GetRowViewportCount() => 1 + extraRowViewports;
+        public int GetColumnViewportCount() => 1 + extraColumnViewports;
         public int GetActiveRowViewportIndex() => 0;
         public int GetActiveColumnViewportIndex() => 0;
-        public int GetViewportPreferredWidth(int columnViewportIndex) => Width;
+        public int GetViewportPreferredWidth(int columnViewportIndex) => preferredWidths.TryGetValue(columnViewportIndex, out var w) ? w : Width;
         public int GetViewportPreferredHeight(int rowViewportIndex) => Height;
         public SpreadView GetRootWorkbook() => view;
         public void ShowActiveCell(VerticalPosition v, HorizontalPosition h)
@@ -148,8 +198,26 @@ namespace FarPoint.Win.Spread
                 LeftColumn = h == HorizontalPosition.Center ? s.ActiveColumnIndex - cols / 2 : h == HorizontalPosition.Right ? s.ActiveColumnIndex - cols + 1 : s.ActiveColumnIndex < LeftColumn || h == HorizontalPosition.Left ? s.ActiveColumnIndex : s.ActiveColumnIndex - cols + 1;
             TopRow = Math.Max(0, TopRow); LeftColumn = Math.Max(0, LeftColumn); Invalidate();
         }
-        public void ShowRow(int rowViewportIndex, int row, VerticalPosition v) { TopRow = Math.Max(0, row); Invalidate(); }
-        public void ShowColumn(int columnViewportIndex, int column, HorizontalPosition h) { LeftColumn = Math.Max(0, column); Invalidate(); }
+        /// <summary>Scrolls so that the row is at the top, centre or bottom (Nearest: only if it is out of view).</summary>
+        public void ShowRow(int rowViewportIndex, int row, VerticalPosition v)
+        {
+            int rows = VisibleRowCount();
+            if (v == VerticalPosition.Top) TopRow = row;
+            else if (v == VerticalPosition.Center) TopRow = row - rows / 2;
+            else if (v == VerticalPosition.Bottom) TopRow = row - rows + 1;
+            else if (row < TopRow) TopRow = row; else if (row >= TopRow + rows) TopRow = row - rows + 1;
+            TopRow = Math.Max(0, TopRow); Invalidate();
+        }
+        /// <summary>Scrolls so that the column is at the left, centre or right (Nearest: only if it is out of view).</summary>
+        public void ShowColumn(int columnViewportIndex, int column, HorizontalPosition h)
+        {
+            int cols = VisibleColumnCount();
+            if (h == HorizontalPosition.Left) LeftColumn = column;
+            else if (h == HorizontalPosition.Center) LeftColumn = column - cols / 2;
+            else if (h == HorizontalPosition.Right) LeftColumn = column - cols + 1;
+            else if (column < LeftColumn) LeftColumn = column; else if (column >= LeftColumn + cols) LeftColumn = column - cols + 1;
+            LeftColumn = Math.Max(0, LeftColumn); Invalidate();
+        }
         public void ShowCell(int rowViewportIndex, int columnViewportIndex, int row, int column, VerticalPosition v, HorizontalPosition h) { TopRow = Math.Max(0, row); LeftColumn = Math.Max(0, column); Invalidate(); }
 
         // ---- input and action maps
@@ -162,12 +230,12 @@ namespace FarPoint.Win.Spread
 
         // ---- clipboard (tab separated text, as other programs use it)
         public void ClipboardCopy() => ClipboardCopy(ClipboardCopyOptions.All);
-        public void ClipboardCopy(ClipboardCopyOptions options)
+        public void ClipboardCopy(ClipboardCopyOptions options) { var s = ActiveSheet; if (s != null) CopyBlock(s, SelectedBlock(s)); }
+        internal static void CopyBlock(SheetView s, CellRange r)
         {
-            var s = ActiveSheet; if (s == null) return;
-            var r = SelectedBlock(s); var sb = new System.Text.StringBuilder();
+            var sb = new System.Text.StringBuilder();
             for (int i = 0; i < r.RowCount; i++) { for (int j = 0; j < r.ColumnCount; j++) { if (j > 0) sb.Append('\t'); sb.Append(s.GetText(r.Row + i, r.Column + j)); } sb.Append("\r\n"); }
-            try { Clipboard.SetText(sb.ToString()); } catch (Exception) { }
+            try { if (sb.Length > 0) Clipboard.SetText(sb.ToString()); } catch (Exception) { }
         }
         public void ClipboardCut() { ClipboardCopy(); var s = ActiveSheet; if (s == null) return; var r = SelectedBlock(s); s.ClearRange(r.Row, r.Column, r.RowCount, r.ColumnCount, true); }
         public void ClipboardPaste() => ClipboardPaste(ClipboardPasteOptions.All);
@@ -175,6 +243,11 @@ namespace FarPoint.Win.Spread
         {
             var s = ActiveSheet; if (s == null) return; string text;
             try { text = Clipboard.GetText(); } catch (Exception) { return; }
+            PasteText(s, text);
+        }
+        /// <summary>Puts tab-separated text into the sheet from its active cell.</summary>
+        internal static void PasteText(SheetView s, string text)
+        {
             if (string.IsNullOrEmpty(text)) return;
             var lines = text.Replace("\r\n", "\n").TrimEnd('\n').Split('\n');
             for (int i = 0; i < lines.Length; i++) { var f = lines[i].Split('\t'); for (int j = 0; j < f.Length; j++) s.SetText(s.ActiveRowIndex + i, s.ActiveColumnIndex + j, f[j]); }
@@ -208,7 +281,12 @@ namespace FarPoint.Win.Spread
             for (int c = LeftColumn, cx = hw; c < s.ColumnCount && cx <= x; c++) { if (x < cx + ColW(s, c)) col = c; cx += ColW(s, c); }
             for (int r = TopRow, ry = hh; r < s.RowCount && ry <= y; r++) { if (y < ry + RowH(s, r)) row = r; ry += RowH(s, r); }
             if (x < hw && y < hh) h.Type = HitTestType.Corner;
-            else if (y < hh) { h.Type = HitTestType.ColumnHeader; h.HeaderInfo = new HeaderHitTestInformation(-1, col); }
+            else if (y < hh)
+            {
+                int edge = -1;
+                for (int c = LeftColumn, cx = hw; c < s.ColumnCount && cx <= x + 3; c++) { cx += ColW(s, c); if (Math.Abs(x - cx) <= 3) edge = c; }
+                h.Type = HitTestType.ColumnHeader; h.HeaderInfo = new HeaderHitTestInformation(-1, col, edge);
+            }
             else if (x < hw) { h.Type = HitTestType.RowHeader; h.HeaderInfo = new HeaderHitTestInformation(row, -1); }
             else if (row >= 0 && col >= 0) { h.Type = HitTestType.Viewport; h.ViewportInfo = new ViewportHitTestInformation(row, col); }
             return h;
@@ -391,6 +469,7 @@ namespace FarPoint.Win.Spread
     }
 
     public enum ClipboardCopyOptions { All, AsString, AsStringSkipHidden }
+    public enum CursorType { Normal, ColumnHeader, RowHeader, ColumnResize, RowResize, Corner, DragDrop, LockedCell }
     public enum LegacyBehaviors { None }
 
     public class HitTestInformation
@@ -402,5 +481,13 @@ namespace FarPoint.Win.Spread
         public HeaderHitTestInformation RowHeaderInfo => Type == HitTestType.RowHeader ? HeaderInfo : null;
     }
     public class ViewportHitTestInformation { public ViewportHitTestInformation(int row, int column) { Row = row; Column = column; } public int Row { get; } public int Column { get; } }
-    public class HeaderHitTestInformation { public HeaderHitTestInformation(int row, int column) { Row = row; Column = column; } public int Row { get; } public int Column { get; } }
+    public class HeaderHitTestInformation
+    {
+        public HeaderHitTestInformation(int row, int column, int resizingColumn = -1) { Row = row; Column = column; ResizingColumn = resizingColumn; }
+        public int Row { get; }
+        public int Column { get; }
+        /// <summary>The column whose right edge is under the point, or -1.</summary>
+        public int ResizingColumn { get; }
+        public bool InColumnResize => ResizingColumn >= 0;
+    }
 }

@@ -9,6 +9,7 @@ using FarPoint.Win.Spread.Model;
 namespace FarPoint.Win.Spread
 {
     /// <summary>What a cell, row, column or header keeps besides its value.</summary>
+    [Serializable]
     internal class CellData
     {
         public object Value; public string Formula; public string Note; public object Tag;
@@ -16,6 +17,8 @@ namespace FarPoint.Win.Spread
         public CellHorizontalAlignment? HAlign; public CellVerticalAlignment? VAlign;
         public CellType.ICellType CellType; public int ColumnSpan = 1, RowSpan = 1;
         public CellData Copy() => (CellData)MemberwiseClone();
+        public void CopyFrom(CellData d) { Value = d.Value; Formula = d.Formula; Note = d.Note; Tag = d.Tag; Font = d.Font; BackColor = d.BackColor; ForeColor = d.ForeColor; Locked = d.Locked; CanFocus = d.CanFocus; HAlign = d.HAlign; VAlign = d.VAlign; CellType = d.CellType; Renderer = d.Renderer; Editor = d.Editor; ColumnSpan = d.ColumnSpan; RowSpan = d.RowSpan; }
+        public object Renderer; public object Editor;
     }
 
     /// <summary>A grid of CellData that can grow and shift rows/columns.</summary>
@@ -57,6 +60,7 @@ namespace FarPoint.Win.Spread
             items = n;
         }
     }
+    [Serializable]
     internal class AxisData : CellData { public float? Size; public string Label; public bool? Visible; public bool? Resizable; public bool? Sortable; public int? MergePolicy; }
 
     /// <summary>One sheet of a grid.</summary>
@@ -76,6 +80,35 @@ namespace FarPoint.Win.Spread
         public void Reset() { store.Clear(); rowData.items.Clear(); colData.items.Clear(); Models.Selection.ranges.Clear(); ActiveRowIndex = 0; ActiveColumnIndex = 0; }
 
         public string SheetName { get; set; } = "Sheet1";
+        public int FrozenRowCount { get; set; }
+        public int FrozenColumnCount { get; set; }
+        public PrintInfo PrintInfo { get; set; } = new PrintInfo();
+        public HeaderAutoText ColumnHeaderAutoText { get => ColumnHeader.AutoText; set => ColumnHeader.AutoText = value; }
+        public HeaderAutoText RowHeaderAutoText { get => RowHeader.AutoText; set => RowHeader.AutoText = value; }
+        float zoom = 1f;
+        /// <summary>Zoom of this sheet's cells (1 = 100 %).</summary>
+        public float ZoomFactor { get => zoom; set { zoom = Math.Max(0.1f, Math.Min(4f, value)); owner?.Invalidate(); } }
+        /// <summary>The undo manager of the grid that holds this sheet.</summary>
+        public UndoRedo.UndoManager UndoManager => owner?.UndoManager;
+        public void ShowActiveCell(VerticalPosition v, HorizontalPosition h) => owner?.ShowActiveCell(v, h);
+        /// <summary>Joins a block of cells into one shown cell.</summary>
+        public void AddSpanCell(int row, int column, int rowCount, int columnCount) { var d = store.GetOrAdd(row, column); d.RowSpan = rowCount; d.ColumnSpan = columnCount; }
+        public void RemoveSpanCell(int row, int column) { var d = store.Get(row, column); if (d != null) d.RowSpan = d.ColumnSpan = 1; }
+        /// <summary>Copies the selected block to the clipboard as tab-separated text.</summary>
+        public void ClipboardCopy() => FpSpread.CopyBlock(this, FpSpread.SelectedBlock(this));
+        /// <summary>Pastes at the active cell: a CellInfoRange (with its row/column settings) from data, else its text.</summary>
+        public void ClipboardPaste(ClipboardPasteOptions options, System.Windows.Forms.IDataObject data)
+        {
+            if (data == null) return;
+            if (data.GetData(typeof(CellInfoRange)) is CellInfoRange cells)
+            {
+                cells.PasteTo(this, ActiveRowIndex, ActiveColumnIndex, options);
+                (data.GetData(typeof(RowClipInfoRange)) as RowClipInfoRange)?.PasteTo(this, ActiveRowIndex);
+                (data.GetData(typeof(ColumnClipInfoRange)) as ColumnClipInfoRange)?.PasteTo(this, ActiveColumnIndex);
+            }
+            else if (data.GetData(System.Windows.Forms.DataFormats.UnicodeText) is string text) FpSpread.PasteText(this, text);
+            owner?.Invalidate();
+        }
         public ReferenceStyle ReferenceStyle { get; set; }
         public Color GrayAreaBackColor { get; set; } = SystemColors.ControlDark;
         public SheetModels Models { get; }
@@ -232,6 +265,54 @@ namespace FarPoint.Win.Spread
 
     public enum NonEmptyItemFlag { Data, Style, Tag, Formula }
 
+    /// <summary>A copy of a block of cells (values and formats), to put back with ClipboardPaste.</summary>
+    [Serializable]
+    public class CellInfoRange
+    {
+        internal CellData[,] cells;
+        public int RowCount => cells.GetLength(0);
+        public int ColumnCount => cells.GetLength(1);
+        /// <summary>Copies the block; for whole rows (or columns) also their row (or column) settings.</summary>
+        public static CellInfoRange FromCellRange(SheetView sheet, CellRange range, out RowClipInfoRange rowInfo, out ColumnClipInfoRange columnInfo)
+        {
+            int r0 = Math.Max(0, range.Row), c0 = Math.Max(0, range.Column);
+            int rc = range.Row < 0 ? sheet.RowCount : range.RowCount, cc = range.Column < 0 ? sheet.ColumnCount : range.ColumnCount;
+            var ci = new CellInfoRange { cells = new CellData[Math.Max(0, rc), Math.Max(0, cc)] };
+            for (int r = 0; r < rc; r++) for (int c = 0; c < cc; c++) ci.cells[r, c] = sheet.store.Get(r0 + r, c0 + c)?.Copy();
+            rowInfo = range.Column < 0 ? new RowClipInfoRange(sheet.rowData, r0, rc) : null;
+            columnInfo = range.Row < 0 ? new ColumnClipInfoRange(sheet.colData, c0, cc) : null;
+            return ci;
+        }
+        internal void PasteTo(SheetView sheet, int row, int column, ClipboardPasteOptions options)
+        {
+            if (row + RowCount > sheet.RowCount) sheet.RowCount = row + RowCount;
+            if (column + ColumnCount > sheet.ColumnCount) sheet.ColumnCount = column + ColumnCount;
+            for (int r = 0; r < RowCount; r++) for (int c = 0; c < ColumnCount; c++)
+            {
+                var d = cells[r, c];
+                if (options == ClipboardPasteOptions.Values) sheet.SetValue(row + r, column + c, d?.Value);
+                else if (d == null) sheet.store.Remove(row + r, column + c);
+                else sheet.store.GetOrAdd(row + r, column + c).CopyFrom(d);
+            }
+        }
+    }
+    /// <summary>Settings (height, label ...) of copied rows.</summary>
+    [Serializable]
+    public class RowClipInfoRange
+    {
+        readonly AxisData[] items;
+        internal RowClipInfoRange(AxisStore store, int first, int count) { items = new AxisData[Math.Max(0, count)]; for (int i = 0; i < items.Length; i++) items[i] = (AxisData)store.Get(first + i)?.Copy(); }
+        internal void PasteTo(SheetView sheet, int first) { for (int i = 0; i < items.Length; i++) if (items[i] == null) sheet.rowData.items.Remove(first + i); else sheet.rowData.items[first + i] = (AxisData)items[i].Copy(); }
+    }
+    /// <summary>Settings (width ...) of copied columns.</summary>
+    [Serializable]
+    public class ColumnClipInfoRange
+    {
+        readonly AxisData[] items;
+        internal ColumnClipInfoRange(AxisStore store, int first, int count) { items = new AxisData[Math.Max(0, count)]; for (int i = 0; i < items.Length; i++) items[i] = (AxisData)store.Get(first + i)?.Copy(); }
+        internal void PasteTo(SheetView sheet, int first) { for (int i = 0; i < items.Length; i++) if (items[i] == null) sheet.colData.items.Remove(first + i); else sheet.colData.items[first + i] = (AxisData)items[i].Copy(); }
+    }
+
     /// <summary>Style defaults of a sheet.</summary>
     public class StyleInfo
     {
@@ -243,7 +324,10 @@ namespace FarPoint.Win.Spread
         public CellVerticalAlignment VerticalAlignment { get; set; }
         public CellType.ICellType CellType { get; set; }
         public object Renderer { get; set; }
+        public object Editor { get; set; }
         public string Name { get; set; }
+        public string Parent { get; set; }
+        public Color NoteIndicatorColor { get; set; } = Color.Red;
     }
 
     /// <summary>Column header, row header or column footer of a sheet: its own cells and sizes.</summary>
@@ -257,7 +341,7 @@ namespace FarPoint.Win.Spread
         public bool Visible { get; set; } = true;
         public HeaderAutoText AutoText { get; set; } = HeaderAutoText.Letters;
         public int AutoTextIndex { get; set; } = -1;
-        public object DefaultStyle { get; set; }
+        public StyleInfo DefaultStyle { get; set; } = new StyleInfo();
         public Color HorizontalGridLine { get; set; }
         public Color VerticalGridLine { get; set; }
         public Cells Cells => new Cells(sheet, store);

@@ -19,10 +19,13 @@ namespace FarPoint.Win.Spread
     {
         public Keystroke(Keys keyCode, Keys modifiers) { KeyCode = keyCode; Modifiers = modifiers; }
         public Keystroke(Keys keyCode, Keys modifiers, bool onKeyRelease) : this(keyCode, modifiers) { }
+        /// <summary>A typed character.</summary>
+        public Keystroke(char keyChar) { KeyChar = keyChar; }
+        public char KeyChar { get; }
         public Keys KeyCode { get; }
         public Keys Modifiers { get; }
-        public override bool Equals(object obj) => obj is Keystroke k && k.KeyCode == KeyCode && k.Modifiers == Modifiers;
-        public override int GetHashCode() => (int)KeyCode ^ ((int)Modifiers << 1);
+        public override bool Equals(object obj) => obj is Keystroke k && k.KeyCode == KeyCode && k.Modifiers == Modifiers && k.KeyChar == KeyChar;
+        public override int GetHashCode() => (int)KeyCode ^ ((int)Modifiers << 1) ^ KeyChar;
     }
 
     public class InputMap
@@ -133,21 +136,27 @@ namespace FarPoint.Win.Spread
     }
     public class ColumnWidthChangingEventArgs : SpreadViewEventArgs
     {
-        public ColumnWidthChangingEventArgs(SpreadView view, List<ColumnWidthChangeExtents> columnList) : base(view) { ColumnList = columnList; }
+        public ColumnWidthChangingEventArgs(SpreadView view, List<ColumnWidthChangeExtents> columnList, int width) : base(view) { ColumnList = columnList; Width = width; }
+        /// <summary>The new width.</summary>
+        public int Width { get; set; }
         public List<ColumnWidthChangeExtents> ColumnList { get; }
         public bool Cancel { get; set; }
     }
     public class ColumnViewportWidthChangedEventArgs : EventArgs
     {
-        public ColumnViewportWidthChangedEventArgs(int index, int width) { Index = index; Width = width; }
-        public int Index { get; }
+        public ColumnViewportWidthChangedEventArgs(int viewportIndex, int width) { ViewportIndex = viewportIndex; Width = width; }
+        public int ViewportIndex { get; }
+        public int Index => ViewportIndex;
         public int Width { get; }
     }
     public class ScrollTipFetchEventArgs : EventArgs
     {
-        public ScrollTipFetchEventArgs(SpreadView view, int index, bool vertical) { View = view; Index = index; }
+        public ScrollTipFetchEventArgs(SpreadView view, int row, int column) { View = view; Row = row; Column = column; }
         public SpreadView View { get; }
-        public int Index { get; }
+        /// <summary>The row scrolled to (-1 when scrolling sideways).</summary>
+        public int Row { get; }
+        /// <summary>The column scrolled to (-1 when scrolling up or down).</summary>
+        public int Column { get; }
         public string TipText { get; set; }
         public bool ShowTip { get; set; } = true;
     }

@@ -28,6 +28,7 @@ namespace FarPoint.Win.Spread
 }
 namespace FarPoint.Win
 {
+    public enum TextOrientation { TextHorizontal, TextVertical, TextTopDown, TextBottomUp, TextRotateCustom }
     public enum ButtonTextAlign { TextBottomPictureTop, TextTopPictureBottom, TextLeftPictureRight, TextRightPictureLeft }
     public enum FocusRectangle { None, Text, Picture, TextAndPicture, Button }
 }

@@ -13,6 +13,17 @@ namespace FarPoint.Win.Spread.Model
         public CellRange(int row, int column, int rowCount, int columnCount)
         { Row = row; Column = column; RowCount = rowCount; ColumnCount = columnCount; }
         public override string ToString() => $"{Row},{Column},{RowCount},{ColumnCount}";
+        /// <summary>True when the range lies inside the sheet (-1 row or column stands for all);
+        /// an empty range counts only when allowEmpty.</summary>
+        public bool IsValidRange(SheetView sheet, bool allowEmpty)
+        {
+            if (sheet == null) return false;
+            bool rowsOk = Row == -1 ? RowCount == -1 : Row >= 0 && RowCount >= 0 && Row + RowCount <= sheet.RowCount;
+            bool colsOk = Column == -1 ? ColumnCount == -1 : Column >= 0 && ColumnCount >= 0 && Column + ColumnCount <= sheet.ColumnCount;
+            return rowsOk && colsOk && (allowEmpty || (RowCount != 0 && ColumnCount != 0));
+        }
+        public bool IntersectColumn(int column) => Column == -1 || (column >= Column && column < Column + ColumnCount);
+        public bool IntersectRow(int row) => Row == -1 || (row >= Row && row < Row + RowCount);
         public bool Contains(int row, int column) =>
             (Row == -1 || (row >= Row && row < Row + RowCount)) && (Column == -1 || (column >= Column && column < Column + ColumnCount));
     }
@@ -50,6 +61,32 @@ namespace FarPoint.Win.Spread.Model
             ranges[ranges.Count - 1] = new CellRange(r0, c0, rc, cc); OnChanged();
         }
         public int SelectionCount => ranges.Count;
+        public int Count => ranges.Count;
+        public CellRange this[int index] => GetSelection(index);
+        /// <summary>Takes a block out of the selection: a range equal to it is dropped, a range holding
+        /// whole columns (or rows) loses those columns (or rows).</summary>
+        public void RemoveSelection(int row, int column, int rowCount, int columnCount)
+        {
+            var cut = new List<CellRange>();
+            foreach (var r in ranges)
+            {
+                if (r.Row == row && r.Column == column && r.RowCount == rowCount && r.ColumnCount == columnCount) continue;
+                if (row == -1 && r.Column != -1 && column < r.Column + r.ColumnCount && column + columnCount > r.Column)
+                {
+                    if (column > r.Column) cut.Add(new CellRange(r.Row, r.Column, r.RowCount, column - r.Column));
+                    if (column + columnCount < r.Column + r.ColumnCount) cut.Add(new CellRange(r.Row, column + columnCount, r.RowCount, r.Column + r.ColumnCount - column - columnCount));
+                    continue;
+                }
+                if (column == -1 && r.Row != -1 && row < r.Row + r.RowCount && row + rowCount > r.Row)
+                {
+                    if (row > r.Row) cut.Add(new CellRange(r.Row, r.Column, row - r.Row, r.ColumnCount));
+                    if (row + rowCount < r.Row + r.RowCount) cut.Add(new CellRange(row + rowCount, r.Column, r.Row + r.RowCount - row - rowCount, r.ColumnCount));
+                    continue;
+                }
+                cut.Add(r);
+            }
+            ranges.Clear(); ranges.AddRange(cut); OnChanged();
+        }
         public CellRange GetSelection(int index) => index >= 0 && index < ranges.Count ? ranges[index] : null;
         public CellRange[] GetSelections() => ranges.ToArray();
         public bool IsSelected(int row, int column) { foreach (var r in ranges) if (r.Contains(row, column)) return true; return false; }
