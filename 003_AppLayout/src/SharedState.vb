@@ -212,7 +212,7 @@ Module SharedState
     Public Const Enquiry As String = vbEnquiry
     Public Const Acknowledge As String = vbAcknowledge
     Public Const Bell As String = vbBell
-    Public Const LineFeed As String = vbLf
+    Public Const chrLF As String = vbLf
     Public Const CarriageReturn As String = vbCr
 
     Public Const SpaceText As String = " "
