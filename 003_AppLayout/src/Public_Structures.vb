@@ -1128,8 +1128,8 @@ Public Structure IndexPairType
 End Structure
 
 ''' <summary>
-''' In a new instance the Color fields are Color.Empty and Rows is Nothing until they are set.
-''' RowCount and ColumnCount are stored separately from the size of Rows.
+''' In a new instance the Color fields are Color.Empty and Steps is Nothing until they are set.
+''' StepCount and ColumnCount are stored separately from the size of Steps.
 ''' </summary>
 Public Structure ColorSchemeType
     Public HighlightColor As System.Drawing.Color
@@ -2073,7 +2073,7 @@ Public Structure TitleIndexType
 End Structure
 
 ''' <summary>
-''' StepCount is stored separately from the length of Steps.
+''' ConditionCount is stored separately from the length of Conditions.
 ''' </summary>
 Public Structure SeriesGroupType
     Public Conditions As ItemDetailType()
