@@ -260,10 +260,11 @@ Public Module Enums
         TwoSided = 2
     End Enum
 
+    ''' <summary>Alternative of a one-sample test, in the order not equal, less than, greater than.</summary>
     Public Enum _AltHypo
         TwoSided = 0
-        OneSidedRight = 1
-        OneSidedLeft = 2
+        OneSidedLeft = 1
+        OneSidedRight = 2
     End Enum
 
     ''' <summary>Procedure numbers (the Pass number of a panel).</summary>
