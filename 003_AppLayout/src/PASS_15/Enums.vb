@@ -247,17 +247,17 @@ Public Module Enums
         [Single]
     End Enum
 
-    ''' <summary>Direction of the alternative; Up, Down and TwoSided give tail types 1, 2 and 3.</summary>
+    ''' <summary>Direction of the alternative, two-sided first as in _AltHypo.</summary>
     Public Enum _AltHypoDirection2
+        TwoSided = 0
         Up = 1
         Down = 2
-        TwoSided = 3
-        UpAndDown = 4
+        UpAndDown = 3
     End Enum
 
     Public Enum _AltHypo2
+        TwoSided = 0
         OneSided = 1
-        TwoSided = 2
     End Enum
 
     ''' <summary>Alternative of a one-sample test, in the order not equal, less than, greater than.</summary>
