@@ -8,7 +8,9 @@ Module LayoutConstants
 
     ''' <summary>
     ''' The option row a layout asks LabelLayout.LoadEntryValues for. Each value is a page kind of
-    ''' Layouts.PageKinds, which is what LoadEntryValues takes.
+    ''' Layouts.PageKinds, which is what LoadEntryValues takes: Highlight is a three-combo row (its
+    ''' callers fill scope slot 106), the others one-combo rows (their callers fill slots 102, 104
+    ''' and 107).
     ''' </summary>
     Public Enum SectionKind
         Standard = Layouts.PageKinds.Footer

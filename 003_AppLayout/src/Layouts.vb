@@ -2,22 +2,25 @@
 Module Layouts
 
     ''' <summary>
-    ''' Page kinds of LabelLayout.LoadEntryValues. Footer, RTR1, ER2, BEGBAL, ETR1 and LTR1 get the
-    ''' one-combo option row, Header and TR2 the three-combo one; the other kinds add no row.
+    ''' Page kinds of LabelLayout.LoadEntryValues, in the order of their first label ids (3732 to
+    ''' 3746). Footer, RTR1, ER2, BEGBAL, ETR1 and LTR1 get the one-combo option row, Header and TR2
+    ''' the three-combo one. Warning, ScreenIds and GroupScreens are names the layouts use for kinds
+    ''' of the one-combo row: their callers fill the scope slots 102, 104 and 107 of that row. The
+    ''' kinds from Body on add no row.
     ''' </summary>
     Public Enum PageKinds
         Footer = 0
-        Header
-        Warning
-        ScreenIds
-        GroupScreens
-        RTR1
-        TR2
-        ER2
-        BEGBAL
-        ETR1
-        LTR1
-        Body
+        Header = 1
+        RTR1 = 2
+        TR2 = 3
+        ER2 = 4
+        BEGBAL = 5
+        ETR1 = 6
+        LTR1 = 7
+        Warning = RTR1
+        ScreenIds = ER2
+        GroupScreens = BEGBAL
+        Body = 8
         Primary
         Summary
         MasterPeriodID
