@@ -1,7 +1,7 @@
 using System;
 using Extreme.Collections;
 using Extreme.Mathematics;
-using Extreme.Mathematics.CoreImplementations;
+using static Extreme.Mathematics.CoreImplementations;
 using Extreme.Mathematics.Generic;
 using Extreme.Mathematics.LinearAlgebra.Implementation;
 

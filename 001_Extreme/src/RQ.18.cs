@@ -6,7 +6,6 @@ using Extreme.Mathematics.Generic;
 using Extreme.Mathematics.Curves;
 using Extreme.Statistics;
 using Extreme.Statistics.Distributions;
-using Extreme.Statistics.EstimationMethods;
 using Extreme.Mathematics.LinearAlgebra;
 using Extreme.Mathematics.LinearAlgebra.Implementation;
 using Extreme.Mathematics.SignalProcessing;

@@ -8,7 +8,6 @@ using System.Threading;
 using Extreme.Collections;
 using Extreme.Mathematics;
 using Extreme.Mathematics.Generic;
-using Extreme.Mathematics.CoreImplementations;
 using Extreme.Statistics.Distributions;
 using Extreme.Statistics.Tests;
 using Extreme.Mathematics.LinearAlgebra;
