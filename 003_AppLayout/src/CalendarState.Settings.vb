@@ -87,7 +87,7 @@ Partial Module CalendarState
             SharedState.ChartColorScheme = NumericConverter.ToDouble(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(22468), ResourceStrings.GetString(28998), ResourceStrings.GetString(20279), 500))
             SharedState.ChartMarkerSize = NumericConverter.ToDouble(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(22468), ResourceStrings.GetString(101026), ResourceStrings.GetString(1976), 500))
             SharedState.ChartPointCount = NumericConverter.ToDouble(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(22468), ResourceStrings.GetString(101051), ResourceStrings.GetString(1976), 500))
-            With SharedState.ChartPlacement
+            With SharedState.WindowPlacement
                 .Force00 = NumericConverter.ToDouble(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(22468), ResourceStrings.GetString(301719), ResourceStrings.GetString(1976), 500))
             End With
             SharedState.ZoomLevel = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(294400), ResourceStrings.GetString(294415), ResourceStrings.GetString(9038), 500))
@@ -105,12 +105,13 @@ Partial Module CalendarState
             SharedState.MarginBottom = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(22468), ResourceStrings.GetString(301901), ResourceStrings.GetString(2002), 500))
             SharedState.TickLength = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(22468), ResourceStrings.GetString(301914), ResourceStrings.GetString(2023), 500))
             SharedState.TickCount = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(22468), ResourceStrings.GetString(301935), ResourceStrings.GetString(2016), 500))
-            ' The slot list is stored as a single text entry. After splitting, fields(1) holds the
-            ' count and fields(2) onward hold the values.
+            ' The slot list is stored as a single text entry, its parts joined by the separator
+            ' LoadFavoritesView writes. After splitting, fields(1) holds the count and fields(2)
+            ' onward hold the values.
             slotText = IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(294600), ResourceStrings.GetString(294621), ResourceStrings.GetString(1976), 500)
             ' The loop below reads up to fields(count + 1) without checking fieldCount, so the
             ' stored text must supply that many values.
-            ColumnParser.SplitFields(fieldCount, slotText, fields)
+            fieldCount = ColumnParser.SplitFields(slotText, ResourceStrings.GetString(33410), fields)
             SharedState.SingleSlot(0) = Val(fields(1))
             ' With a count of 0 or less, the array keeps its current size and its entries above
             ' index 0 are left as they were.
