@@ -1,7 +1,6 @@
 using System.Reflection;
 using Extreme.Mathematics.Implementation;
 using Extreme.Mathematics.SignalProcessing;
-using Extreme.Utilities;
 namespace Extreme.Mathematics {   
     /// <summary>
 	/// Gives access to implementations of the supported features.

@@ -1,7 +1,6 @@
 using System;
 using Extreme.Mathematics;
 using Extreme.Collections;
-using Extreme.Numerics;
 
 namespace Extreme.Mathematics.Generic.LinearAlgebra
 {

@@ -1,7 +1,6 @@
 using Extreme.Collections;
 using Extreme.Mathematics.Generic;
 using Extreme.Mathematics.Implementation;
-using Extreme.Mathematics.Threading;
 using System;
 using System.Linq;
 

@@ -1,7 +1,5 @@
 using System;
 
-using Extreme.Numerics;
-using Extreme.Numerics.Providers;
 
 namespace Extreme.Mathematics.LinearAlgebra.Providers {
   /// <summary>

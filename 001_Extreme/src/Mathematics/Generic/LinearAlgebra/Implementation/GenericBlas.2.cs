@@ -3,7 +3,6 @@ using System.Linq;
 using Extreme.Collections;
 using Extreme.Mathematics;
 using Extreme.Mathematics.Implementation;
-using Extreme.Numerics;
 
 namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 {

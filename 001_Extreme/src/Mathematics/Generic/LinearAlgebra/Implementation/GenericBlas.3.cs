@@ -13,8 +13,6 @@ using Extreme.Mathematics.LinearAlgebra;
 using Extreme.Mathematics.Algorithms;
 using Extreme.Mathematics.SignalProcessing;
 using Extreme.Mathematics.Curves;
-using Extreme.Numerics;
-using Extreme.Numerics.Random;
 
 #endregion
 namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation

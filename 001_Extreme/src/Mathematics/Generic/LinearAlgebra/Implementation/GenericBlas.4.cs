@@ -4,7 +4,6 @@ using Extreme.Mathematics;
 using Extreme.Mathematics.LinearAlgebra;
 using Extreme.Mathematics.Collections;
 using Extreme.Mathematics.Implementation;
-using Extreme.Threading;
 using Extreme.Collections;
 #pragma warning disable 1591
 

@@ -8,7 +8,6 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
     using Extreme.Mathematics.Implementation;
     using Extreme.Mathematics.LinearAlgebra.Implementation;
 
-    using Extreme.Parallelization;
     using Extreme.Collections;
 
     /// <summary>

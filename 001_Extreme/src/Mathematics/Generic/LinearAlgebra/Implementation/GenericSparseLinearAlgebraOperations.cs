@@ -6,7 +6,6 @@ using System.Security.Permissions;
 using Extreme.Collections;
 using Extreme.Mathematics.Implementation;
 using Extreme.Mathematics.Collections;
-using Extreme.Threading;
 
 namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 {
