@@ -102,7 +102,7 @@ internal class ComplexHermitianEigenvalueDecomposition<T> : Extreme.Mathematics.
 	public override Vector<Complex<T>> SolveInto(TransposeOperation operation, Vector<Complex<T>> rightHandSide, Vector<Complex<T>> result)
 	{
 		VerifyOperation();
-		LinearOperator<Complex<T>>.VerifyDimension(rightHandSide, "rightHandSide");
+		LinearOperator<Complex<T>>.YF(rightHandSide, "rightHandSide");
 		if (BaseMatrix.RowCount != rightHandSide.Length)
 			throw new DimensionMismatchException(
 				DimensionType.Length, "rightHandSide", DimensionType.Row);
@@ -123,7 +123,7 @@ internal class ComplexHermitianEigenvalueDecomposition<T> : Extreme.Mathematics.
 	public override Matrix<Complex<T>> SolveInto(TransposeOperation operation, Matrix<Complex<T>> rightHandSide, Matrix<Complex<T>> result)
 	{
 		VerifyOperation();
-		LinearOperator<Complex<T>>.VerifyDimension(rightHandSide, "rightHandSide");
+		LinearOperator<Complex<T>>.YF(rightHandSide, "rightHandSide");
 		if (BaseMatrix.RowCount != rightHandSide.RowCount)
 			throw new ArgumentException(ExceptionMessages.OperationDimensionMismatch,
 				"rightHandSide");

@@ -107,7 +107,7 @@ namespace Extreme
     {
       CheckState();
 
-      LinearOperator<Complex<A>>.ThrowOnNull(rightHandSide, "rightHandSide");
+      LinearOperator<Complex<A>>.YF(rightHandSide, "rightHandSide");
 
       if(BaseMatrix.RowCount != rightHandSide.Length)
         throw new DimensionMismatchException(DimensionType.Length,
@@ -154,7 +154,7 @@ namespace Extreme
     {
       CheckState();
 
-      LinearOperator<Complex<A>>.ThrowOnNull(rightHandSide, "rightHandSide");
+      LinearOperator<Complex<A>>.YF(rightHandSide, "rightHandSide");
 
       if(BaseMatrix.RowCount != rightHandSide.RowCount)
         throw MatrixLocal.Create("rightHandSide");

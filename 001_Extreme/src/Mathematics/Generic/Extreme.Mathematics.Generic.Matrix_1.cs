@@ -1512,9 +1512,9 @@ namespace Extreme.Mathematics.Generic
                 throw new ArgumentNullException("second");
             // Checks that first and second have compatible dimensions, and also result when one is
             // given, before any work is done.
-            ThrowHelper.CheckSameDimensions("first", first, "second", second);
+            first.YF("first", second, "second");
             if (!ReferenceEquals(result, null))
-                ThrowHelper.CheckSameDimensions("first", first, "result", result);
+                first.YF("first", result, "result");
 
             // The operation is symmetric, so the higher-precedence operand can do the work without
             // changing the result.

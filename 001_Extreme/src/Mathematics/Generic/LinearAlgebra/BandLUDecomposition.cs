@@ -176,7 +176,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       
       this.CheckValidity();
       
-      LinearOperator<A>.ThrowIfNull(rightHandSide, "rightHandSide");
+      LinearOperator<A>.YF(rightHandSide, "rightHandSide");
       if (BaseMatrix.RowCount != rightHandSide.Length)
         throw new DimensionMismatchException(DimensionType.Length,
           "rightHandSide", DimensionType.Row);
@@ -249,7 +249,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       
       this.CheckValidity();
       
-      LinearOperator<A>.ThrowIfNull(rightHandSide, "rightHandSide");
+      LinearOperator<A>.YF(rightHandSide, "rightHandSide");
       CheckRightHandSide(rightHandSide, "rightHandSide");
       Decompose();
       if (IsSingular())

@@ -175,7 +175,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             Validate();
 
             // The right-hand side is checked before the matrix size.
-            LinearOperator<T>.CheckRightHandSide(rightHandSide);
+            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
 
             // A constant matrix larger than 1×1 has identical rows, so it is always singular.
             if (RowCount > 1)
@@ -194,7 +194,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             Validate();
 
             // The right-hand side is checked before the matrix size.
-            LinearOperator<T>.CheckRightHandSide(rightHandSide);
+            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
 
             // A constant matrix larger than 1×1 has identical rows, so it is always singular.
             if (RowCount > 1)

@@ -437,7 +437,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Vector<T> SolveInto(TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
         {
             this.Validate();
-            LinearOperator<T>.ValidateNotNull(rightHandSide, "rightHandSide");
+            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
             if (RowCount != rightHandSide.Length)
                 throw new DimensionMismatchException(DimensionType.Length,
                     "rightHandSide", DimensionType.Row);
@@ -490,7 +490,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Matrix<T> SolveInto(TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
         {
             this.Validate();
-            LinearOperator<T>.ValidateNotNull(rightHandSide, "rightHandSide");
+            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
             if (RowCount != rightHandSide.RowCount)
                 throw MatrixExtensions.NewDimensionMismatchExceptionForMatrixMatrixMultiplication("rightHandSide");
             if (IsSingular())

@@ -1353,7 +1353,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // A plain transpose is handled by the base class.
             if (transpose == TransposeOperation.Transpose)
                 return base.MultiplyAsLeftCore(transpose, right, result);
-            LinearOperator<T>.CheckCompatibility(this, right, transpose, result);
+            ThrowHelper.CheckProductDimensions(this, right, transpose, result);
             var denseRight = right.AsDenseVector();
             var denseResult = result as DenseVector<T>;
             if (denseResult == null)
@@ -1397,7 +1397,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         {
             // Computes leftFactor times left plus productFactor times A times rightFactor. The
             // transpose argument is checked but not otherwise applied.
-            LinearOperator<T>.CheckCompatibility(this, rightFactor, transpose, result);
+            ThrowHelper.CheckProductDimensions(this, rightFactor, transpose, result);
             var denseV = rightFactor.AsDenseVector();
             var denseW = result as DenseVector<T>;
             // With no dense result, the kernel writes into the dense form of left, which may be
@@ -1458,7 +1458,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </summary>
         public override Vector<T> SolveInto(TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
         {
-            LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
+            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
             var chol = GetCholeskyDecomposition();
             if (chol.TryDecompose())
                 return chol.SolveInto(operation, rightHandSide, result);
@@ -1472,7 +1472,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </summary>
         public override Matrix<T> SolveInto(TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
         {
-            LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
+            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
             var chol = GetCholeskyDecomposition();
             if (chol.TryDecompose())
                 return chol.SolveInto(operation, rightHandSide, result);

@@ -355,7 +355,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       // right-hand side is examined.
       this.CheckValidity();
       
-      LinearOperator<T>.ThrowIfNull(rightHandSide, "rightHandSide");
+      LinearOperator<T>.YF(rightHandSide, "rightHandSide");
       if (BaseMatrix.RowCount != rightHandSide.Length)
         throw new DimensionMismatchException(DimensionType.Length, "rightHandSide",
           DimensionType.Row);
@@ -437,7 +437,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       
       this.CheckValidity();
       
-      LinearOperator<T>.ThrowIfNull(rightHandSide, "rightHandSide");
+      LinearOperator<T>.YF(rightHandSide, "rightHandSide");
       if (BaseMatrix.RowCount != rightHandSide.RowCount)
         throw DimensionExceptionFactory.RowCountMismatch("rightHandSide");
 

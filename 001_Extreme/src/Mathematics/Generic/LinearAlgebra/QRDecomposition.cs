@@ -408,7 +408,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Vector<T> SolveInto(TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
         {
             EnsureNotDisposed();
-            LinearOperator<T>.VerifyNonNull(rightHandSide, "rightHandSide");
+            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
             
             if (BaseMatrix.RowCount != rightHandSide.Length)
                 throw new DimensionMismatchException(
@@ -476,7 +476,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Matrix<T> SolveInto(TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
         {
             this.EnsureNotDisposed();
-            LinearOperator<T>.VerifyNonNull(rightHandSide, "rightHandSide");
+            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
 
             if (this.BaseMatrix.RowCount != rightHandSide.RowCount)
                 throw new DimensionMismatchException(DimensionType.Row, "rightHandSide", DimensionType.Row);
@@ -600,7 +600,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </returns>
         public DenseVector<T> LeastSquaresSolve(Vector<T> rightHandSide)
         {
-            LinearOperator<T>.VerifyNonNull(rightHandSide, "rightHandSide");
+            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
 
             if (rightHandSide.Length != BaseMatrix.RowCount)
                 throw new DimensionMismatchException(
@@ -626,7 +626,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </returns>
         public DenseVector<T> LeastSquaresSolve(DenseVector<T> rightHandSide, bool overwrite)
         {
-            LinearOperator<T>.VerifyNonNull(rightHandSide, "rightHandSide");
+            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
             DenseVector<T> result;
             if (rightHandSide.Length != BaseMatrix.RowCount)
                 throw new DimensionMismatchException(

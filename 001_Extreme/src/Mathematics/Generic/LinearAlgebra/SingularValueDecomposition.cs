@@ -182,7 +182,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		public override Matrix<T> SolveInto(TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
 		{
 			VerifyOperation();
-			LinearOperator<T>.VerifyDimension(rightHandSide, "rightHandSide");
+			LinearOperator<T>.YF(rightHandSide, "rightHandSide");
 			if (BaseMatrix.RowCount != rightHandSide.RowCount)
 				throw new ArgumentException(ExceptionMessages.OperationDimensionMismatch, "rightHandSide");
 			requestedFactors = SingularValueDecompositionFactors.All;
@@ -213,7 +213,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		public override Vector<T> SolveInto(TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
 		{
 			VerifyOperation();
-			LinearOperator<T>.VerifyDimension(rightHandSide, "rightHandSide");
+			LinearOperator<T>.YF(rightHandSide, "rightHandSide");
 			if (BaseMatrix.RowCount != rightHandSide.Length)
 				throw new DimensionMismatchException(DimensionType.Length, "rightHandSide", DimensionType.Row);
 			requestedFactors = SingularValueDecompositionFactors.All;

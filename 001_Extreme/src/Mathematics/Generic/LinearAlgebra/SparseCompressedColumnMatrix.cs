@@ -2643,7 +2643,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Vector<T> SolveInto(TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
         {
             base.ThrowIfNotSquare();
-            LinearOperator<T>.ThrowIfNull(rightHandSide, "rightHandSide");
+            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
             if (RowCount != rightHandSide.Length)
                 throw new DimensionMismatchException(DimensionType.Length, "rightHandSide", DimensionType.Row);
 
@@ -2681,7 +2681,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Matrix<T> SolveInto(TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
         {
             base.ThrowIfNotSquare();
-            LinearOperator<T>.ThrowIfNull(rightHandSide, "rightHandSide");
+            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
             if (RowCount != rightHandSide.RowCount)
                 throw MatrixChecks.RowCountMismatch("rightHandSide");
 
