@@ -125,7 +125,7 @@ internal class ComplexHermitianEigenvalueDecomposition<T> : Extreme.Mathematics.
 		VerifyOperation();
 		LinearOperator<Complex<T>>.YF(rightHandSide, "rightHandSide");
 		if (BaseMatrix.RowCount != rightHandSide.RowCount)
-			throw new ArgumentException(ExceptionMessages.OperationDimensionMismatch,
+			throw new ArgumentException(StringResources.GetString("operationDimensionMismatch"),
 				"rightHandSide");
 		Decompose();
 		if (IsSingular())

@@ -119,9 +119,9 @@ namespace Extreme.Collections {
 		/// order.
 		/// </summary>
 		internal DataFrame(IEnumerable<IVector> values, Index<R> rowIndex, Index<C> columnIndex) {
-			Verify.ArgumentNotNull(values, "values");
-			Verify.ArgumentNotNull(rowIndex, "rowIndex");
-			Verify.ArgumentNotNull(columnIndex, "columnIndex");
+			ArgumentCheck.NotNull(values, "values");
+			ArgumentCheck.NotNull(rowIndex, "rowIndex");
+			ArgumentCheck.NotNull(columnIndex, "columnIndex");
 
 			this.columnIndex = columnIndex;
 			this.rowIndex = rowIndex;
@@ -303,7 +303,7 @@ namespace Extreme.Collections {
 			// Only the keys are replaced; column data and order are left as they are. A null
 			// current index skips the length check.
 			set {
-				Verify.ArgumentNotNull(value, "value");
+				ArgumentCheck.NotNull(value, "value");
 				if (columnIndex != null && value.Length != columnIndex.Length)
 					throw new DimensionMismatchException();
 				columnIndex = value;
@@ -455,12 +455,12 @@ namespace Extreme.Collections {
 		/// <param name="index">The index of the column.</param>
 		public IVector this[int index] {
 			get {
-				// Verify.Argument is given the range 0 to column count.
-				Verify.Argument(index, 0, columnIndex.Length, "index");
+				// ArgumentCheck.InRange is given the range 0 to column count.
+				ArgumentCheck.InRange(index, 0, columnIndex.Length, "index");
 				return currentData[index];
 			}
 			set {
-				Verify.Argument(index, 0, columnIndex.Length, "index");
+				ArgumentCheck.InRange(index, 0, columnIndex.Length, "index");
 				// The setter ignores the storage returned by Insert, whereas the key setter
 				// reassigns currentData from it. The value also goes in without the length and
 				// index alignment the key setter applies.
@@ -1014,7 +1014,7 @@ namespace Extreme.Collections {
 			// Rows from this frame come first and the other frame's rows follow. Columns are the
 			// union of both key sets; a column present on only one side is padded with missing
 			// values for the other side's rows.
-			Verify.ArgumentNotNull(other, "other");
+			ArgumentCheck.NotNull(other, "other");
 			// The verify flag is handed to Index.Append unchanged.
 			var newRowIndex = rowIndex.Append(other.RowIndex, verify);
 			var newColumnIndex = Index.Union(this.columnIndex, other.columnIndex);
@@ -1424,7 +1424,7 @@ namespace Extreme.Collections {
 		}
 
 		public DataFrame<R1, C> WithRowIndex<R1>(Index<R1> newRowIndex) {
-			Verify.ArgumentNotNull(newRowIndex, nameof(newRowIndex));
+			ArgumentCheck.NotNull(newRowIndex, nameof(newRowIndex));
 			// The length check is skipped when this frame has no rows.
 			if (newRowIndex.Length != this.rowIndex.Length && this.rowIndex.Length != 0)
 				throw new DimensionMismatchException();
@@ -1436,7 +1436,7 @@ namespace Extreme.Collections {
 		/// indexes reorders the rows to match newRowIndex.
 		/// </summary>
 		DataFrame<A, C> ReindexRows<A>(Index<A> newRowIndex, int[] indexes) {
-			Verify.ArgumentNotNull(newRowIndex, nameof(newRowIndex));
+			ArgumentCheck.NotNull(newRowIndex, nameof(newRowIndex));
 			// The length check means indexes must keep every row. Grouped and multi-key reindexing
 			// reorder rows but never drop them.
 			if (newRowIndex.Length != this.rowIndex.Length && this.rowIndex.Length != 0)
@@ -1519,14 +1519,14 @@ namespace Extreme.Collections {
 		/// </summary>
 		public DataFrame<R1, C> AggregateBy<R1, T, U>
 				(C groupingColumn, Func<Vector<T>, U> aggregator) {
-			Verify.ArgumentNotNull(aggregator, "aggregator");
+			ArgumentCheck.NotNull(aggregator, "aggregator");
 			return AggregateBy<R1, U>(groupingColumn,
 				new AggregatorGroup<U>.VectorBased<T>(aggregator));
 		}
 
 		public DataFrame<R1, C> AggregateBy<R1, T>
 				(C groupingColumnKey, AggregatorGroup<T> aggregator) {
-			Verify.ArgumentNotNull(aggregator, "aggregator");
+			ArgumentCheck.NotNull(aggregator, "aggregator");
 			// This local shadows the columnIndex field with a position.
 			var columnIndex = this.columnIndex.Lookup(groupingColumnKey);
 			if (columnIndex < 0) throw new KeyNotFoundException();
@@ -1542,8 +1542,8 @@ namespace Extreme.Collections {
 
 		public DataFrame<R1, C> AggregateBy<R1, T>
 				(IList<R1> groupingVector, AggregatorGroup<T> aggregator) {
-			Verify.ArgumentNotNull(groupingVector, "groupingVector");
-			Verify.ArgumentNotNull(aggregator, "aggregator");
+			ArgumentCheck.NotNull(groupingVector, "groupingVector");
+			ArgumentCheck.NotNull(aggregator, "aggregator");
 			var grouping = Grouping.Group(groupingVector);
 
 			return AggregateBy(grouping, aggregator);

@@ -78,9 +78,9 @@ namespace Extreme.Collections
         ///   duplicates at each level.</param>
         public static Index<Tuple<T1, T2, T3>> Create<T1, T2, T3>(IList<T1> level1, IList<T2> level2, IList<T3> level3)
         {
-            Ensure.ArgumentNotNull(level1, "level1");
-            Ensure.ArgumentNotNull(level2, "level2");
-            Ensure.ArgumentNotNull(level3, "level3");
+            ArgumentCheck.NotNull(level1, "level1");
+            ArgumentCheck.NotNull(level2, "level2");
+            ArgumentCheck.NotNull(level3, "level3");
 
             return new IndexerTier3<T1, T2, T3>(level1, level2, level3);
         }

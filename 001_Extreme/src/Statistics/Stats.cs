@@ -2502,7 +2502,7 @@ namespace Extreme.Statistics
             {
                 int percent = percents[i];
                 if (!(percent >= 0 && percent <= 100))
-                    throw BBB.dtn("percents");
+                    throw new ArgumentOutOfRangeException("percents");
             }
 
             double[] result = new double[percents.Length];
@@ -2552,7 +2552,7 @@ namespace Extreme.Statistics
             {
                 int percent = percents[i];
                 if (!(percent >= 0 && percent <= 100))
-                    throw BBB.dtn("percents");
+                    throw new ArgumentOutOfRangeException("percents");
             }
 
             double[] result = new double[percents.Length];
@@ -2598,7 +2598,7 @@ namespace Extreme.Statistics
             {
                 int percent = percents[i];
                 if (!(percent >= 0 && percent <= 100))
-                    throw BBB.dtn("percents");
+                    throw new ArgumentOutOfRangeException("percents");
             }
 
             double[] result = new double[percents.Length];

@@ -313,7 +313,7 @@ namespace Extreme.Mathematics.Curves {
 			// An empty interval would make the half width zero and every node collapse to one
 			// point.
 			valid = lowerBound != upperBound;
-			if (!valid) throw new ArgumentException(ST.Get("chebyshevEmptyInterval"), "upperBound");
+			if (!valid) throw new ArgumentException(StringResources.GetString("chebyshevEmptyInterval"), "upperBound");
 
 			double halfWidth = 0.5 * (upperBound - lowerBound);
 			double center = 0.5 * (lowerBound + upperBound);
@@ -416,15 +416,15 @@ namespace Extreme.Mathematics.Curves {
       // rule of a shared basis object is replaced by this check.
       other = combination as ChebyshevSeries;
       valid = !object.ReferenceEquals(other, null);
-      if (!valid) throw new ArgumentException(ST.Get("onlyAddSubtractSameInterval"));
+      if (!valid) throw new ArgumentException(StringResources.GetString("onlyAddSubtractSameInterval"));
 
       valid = lower == other.lower && upper == other.upper;
-      if (!valid) throw new ArgumentException(ST.Get("onlyAddSubtractSameInterval"));
+      if (!valid) throw new ArgumentException(StringResources.GetString("onlyAddSubtractSameInterval"));
 			
 			// This series cannot grow its parameter storage, so the other degree must fit within
 			// the current capacity.
 			valid = other.Degree < Parameters.Count;
-			if (!valid) throw new ArgumentException(ST.Get("polyCapacityTooSmall"));
+			if (!valid) throw new ArgumentException(StringResources.GetString("polyCapacityTooSmall"));
 
       // Only indices up to other.Degree are touched; higher coefficients of the other series are
       // zero by the degree invariant.

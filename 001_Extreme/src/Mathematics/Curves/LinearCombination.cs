@@ -342,7 +342,7 @@ namespace Extreme.Mathematics.Curves
       if (Object.ReferenceEquals(combination, null))
         throw new ArgumentNullException("combination");
       if (combination.Basis != basis)
-        throw new ArgumentException(ST.Get("onlyAddSameBasis"));
+        throw new ArgumentException(StringResources.GetString("onlyAddSameBasis"));
 
       // Declared outside the loops because both branches reuse it.
       int i;  // Loop counter.
@@ -400,7 +400,7 @@ namespace Extreme.Mathematics.Curves
       // Checked here before cloning, unlike the static Add, which leaves the check to the instance
       // method.
       if (combination1.basis != combination2.basis)
-        throw new ArgumentException(ST.Get("onlyAddSameBasis"));
+        throw new ArgumentException(StringResources.GetString("onlyAddSameBasis"));
 
       // Cloning keeps the operands unchanged.
       LinearCombination result = (LinearCombination)combination1.Clone();

@@ -163,9 +163,9 @@ namespace Extreme.Mathematics.LinearAlgebra
       if (startColumn < 0 || startColumn >= matrix.ColumnCount)
         throw new ArgumentOutOfRangeException("startColumn");
       if (startRow + dimension > matrix.RowCount)
-        throw new ArgumentException(ExceptionMessages.dimensionMismatchNotEnoughRows);
+        throw new ArgumentException(StringResources.GetString("dimensionMismatchNotEnoughRows"));
       if (startColumn + dimension > matrix.ColumnCount)
-        throw new ArgumentException(ExceptionMessages.dimensionMismatchNotEnoughColumns);
+        throw new ArgumentException(StringResources.GetString("dimensionMismatchNotEnoughColumns"));
 
       SymmetricMatrix result;
       if (matrix.ElementOrder == MatrixElementOrder.ColumnMajor)
@@ -226,9 +226,9 @@ namespace Extreme.Mathematics.LinearAlgebra
       if (startColumn < 0 || startColumn >= matrix.ColumnCount)
         throw new ArgumentOutOfRangeException("startColumn");
       if (startRow + dimension > matrix.RowCount)
-        throw new ArgumentException(ExceptionMessages.dimensionMismatchNotEnoughRows);
+        throw new ArgumentException(StringResources.GetString("dimensionMismatchNotEnoughRows"));
       if (startColumn + dimension > matrix.ColumnCount)
-        throw new ArgumentException(ExceptionMessages.dimensionMismatchNotEnoughColumns);
+        throw new ArgumentException(StringResources.GetString("dimensionMismatchNotEnoughColumns"));
 
       // Unlike the DenseMatrix overload, this one always copies, so it works for any Matrix but
       // never shares storage.
@@ -1476,7 +1476,7 @@ namespace Extreme.Mathematics.LinearAlgebra
       double alpha, Vector vector, TransposeOperation trans, double beta, DenseVector resultVector)
     {
       // Check params
-      ExceptionMessages.CheckMatrixVectorMultiplyDimensions(this, vector, trans, resultVector);
+      ThrowHelper.CheckProductDimensions(this, vector, trans, resultVector);
       var denseVector = vector as DenseVector;
       if (object.ReferenceEquals(denseVector, null))
         denseVector = vector.ToDenseVector();

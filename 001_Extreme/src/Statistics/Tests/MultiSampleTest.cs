@@ -64,7 +64,7 @@ namespace Extreme.Statistics.Tests
                     // Every item is checked before any is added, so a mixed collection is rejected
                     // without adding anything partially.
                     if (!(item is NumericalVariable))
-                        throw new ArgumentException(TestStrings.testNotNumerical);
+                        throw new ArgumentException(StringResources.GetString("testNotNumerical"));
                 }
                 this.samples.AddRange(samples);
             }

@@ -184,7 +184,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			VerifyOperation();
 			LinearOperator<T>.YF(rightHandSide, "rightHandSide");
 			if (BaseMatrix.RowCount != rightHandSide.RowCount)
-				throw new ArgumentException(ExceptionMessages.OperationDimensionMismatch, "rightHandSide");
+				throw new ArgumentException(StringResources.GetString("operationDimensionMismatch"), "rightHandSide");
 			requestedFactors = SingularValueDecompositionFactors.All;
 			Decompose();
 			if (IsSingular())
