@@ -29,15 +29,15 @@ namespace Extreme.Mathematics
         public double Im { get { return im; } }
         public bool IsReal { get { return im == 0.0; } }
         public bool IsZero { get { return re == 0.0 && im == 0.0; } }
-        public bool IsNaN { get { return double.IsNaN(re) || double.IsNaN(im); } }
         public double Magnitude { get { return default(ComplexDoubleOperations).Magnitude(ToComplex(this)); } }
         public double MagnitudeSquared { get { return re * re + im * im; } }
-        public double Phase { get { return Math.Atan2(im, re); } }
 
         internal static Complex<double> ToComplex(DoubleComplex value) { return new Complex<double>(value.re, value.im); }
         internal static DoubleComplex FromComplex(Complex<double> value) { return new DoubleComplex(value.Re, value.Im); }
 
         public static DoubleComplex Conjugate(DoubleComplex value) { return new DoubleComplex(value.re, -value.im); }
+        /// <summary>Returns the complex conjugate of this number.</summary>
+        public DoubleComplex Conjugate() { return new DoubleComplex(re, -im); }
         /// <summary>Multiplies the conjugate of <paramref name="left"/> by <paramref name="right"/>.</summary>
         public static DoubleComplex ConjugateMultiply(DoubleComplex left, DoubleComplex right)
         {
