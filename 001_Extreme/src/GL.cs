@@ -355,7 +355,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         {
             // Masks the requested operation with a type-dependent value, so for some element types
             // a conjugate transpose may reduce to a plain transpose or none.
-            transpose &= Operations<T>.adc;
+            transpose &= Operations<T>.TransposeMask;
 
             if (result == null) {
                 result = Matrix<T>.Create(RowCount, right.ColumnCount);

@@ -67,6 +67,12 @@ namespace Extreme.Mathematics
             return (Func<T, T>)Delegate.CreateDelegate(typeof(Func<T, T>), implementation, method);
         }
 
+        /// <summary>
+        /// The transpose operations that mean something for <typeparamref name="T"/>: all of them for
+        /// a complex type; for a real type conjugation changes nothing, so only Transpose is kept.
+        /// </summary>
+        public static readonly TransposeOperation TransposeMask = complex != null ? TransposeOperation.ConjugateTranspose : TransposeOperation.Transpose;
+
         /// <summary>Gets whether <typeparamref name="T"/> is a real (not complex) type.</summary>
         public static bool IsReal { get { return complex == null; } }
         /// <summary>Gets whether <typeparamref name="T"/> has IEEE special values (NaN, infinities).</summary>

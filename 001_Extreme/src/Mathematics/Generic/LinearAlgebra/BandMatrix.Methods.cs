@@ -989,7 +989,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
 			// Keeps only the transpose bits that are meaningful for T. The conjugate flag is
 			// dropped for real types.
-			transpose = transpose & Operations<T>.ConjugateTranspose;
+			transpose = transpose & Operations<T>.TransposeMask;
 
 			// depending on structure call appropriate BLAS function
 			DenseVector<T> output;
@@ -1443,7 +1443,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			DenseVector<T> inPlaceVector;
 
 			// Drops the conjugate flag for types where it has no meaning.
-			operation = operation & Operations<T>.ConjugateTranspose;
+			operation = operation & Operations<T>.TransposeMask;
 			switch (Structure)
 			{
 				case MatrixStructure.General:

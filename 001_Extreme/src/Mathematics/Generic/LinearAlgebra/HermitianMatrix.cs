@@ -364,7 +364,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 {
                     // The mask reduces ConjugateTranspose to what the element type supports, which
                     // is plain Transpose for a real T.
-                    var transposeOp = TransposeOperation.ConjugateTranspose & Operations<T>.TransposeAndConjugateSupport;
+                    var transposeOp = TransposeOperation.ConjugateTranspose & Operations<T>.TransposeMask;
                     CoreImplementations<T>.LinearAlgebra.HermitianRankUpdate(
                         result.triangleMode, transposeOp, n, k, Operations<T>.One, storage, Operations<T>.Zero, result.Storage);
                 }

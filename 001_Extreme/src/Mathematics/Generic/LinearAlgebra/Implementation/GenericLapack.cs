@@ -349,7 +349,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			// The transpose flag is reduced with the mask from Operations<T> before it is turned
 			// into a LAPACK character. The option string and the routine therefore see the same
 			// value.
-			trans &= Operations<T>.TransposeOperationMask;
+			trans &= Operations<T>.TransposeMask;
 			string options = ManagedLapack.ToLapackChar(side).ToString() + ManagedLapack.ToLapackChar(trans).ToString();
 			int blockSize = System.Math.Min(64, GenericLapackRoutines<T>.Ilaenv(1, "DORMQR", options, m, n, k, -1));
 			// Here the block size is computed before the order. The result is the same as in the
