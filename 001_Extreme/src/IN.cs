@@ -133,7 +133,7 @@ namespace Extreme
                 if (object.ReferenceEquals(matrix, null))
                     throw new ArgumentNullException("matrix");
                 // Masks the operation against a type-dependent value before it is used.
-                operation &= Operations<A>.adc;
+                operation &= Operations<A>.TransposeMask;
                 if (side == MatrixOperationSide.Left)
                 {
                     if (matrix.RowCount != O.BaseMatrix.RowCount) throw new DimensionMismatchException(DimensionType.Row, "matrix", DimensionType.Row);

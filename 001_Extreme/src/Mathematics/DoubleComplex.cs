@@ -52,6 +52,8 @@ namespace Extreme.Mathematics
         }
 
         public static implicit operator DoubleComplex(double value) { return new DoubleComplex(value, 0.0); }
+        /// <summary>Returns the real part.</summary>
+        public static explicit operator double(DoubleComplex value) { return value.re; }
 
         public static DoubleComplex operator -(DoubleComplex value) { return new DoubleComplex(-value.re, -value.im); }
         public static DoubleComplex operator +(DoubleComplex left, DoubleComplex right) { return new DoubleComplex(left.re + right.re, left.im + right.im); }
