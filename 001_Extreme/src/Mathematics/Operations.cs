@@ -78,7 +78,6 @@ namespace Extreme.Mathematics
         /// <summary>Gets whether <typeparamref name="T"/> has IEEE special values (NaN, infinities).</summary>
         public static bool SupportsIeee { get { return ieee != null; } }
 
-        public static T MinValue { get { return group.MinValue; } }
         public static T MaxValue { get { return group.MaxValue; } }
         public static T Epsilon { get { return Ieee.Epsilon; } }
         public static T MinPositiveValue { get { return Ieee.MinPositiveValue; } }

@@ -11,7 +11,6 @@ namespace Extreme.Mathematics.Generic
     public interface IGroupOperations<T> : IComparer<T>, IEqualityComparer<T>
     {
         T Zero { get; }
-        T MinValue { get; }
         T MaxValue { get; }
         T Add(T left, T right);
         T Subtract(T left, T right);
@@ -95,7 +94,6 @@ namespace Extreme.Mathematics.Generic
     {
         TReal Magnitude(TComplex value);
         TReal Phase(TComplex value);
-        TComplex FromPolar(TReal modulus, TReal phase);
         TComplex Add(TComplex left, TReal right);
         TComplex Subtract(TComplex left, TReal right);
         TComplex Subtract(TReal left, TComplex right);
@@ -115,20 +113,14 @@ namespace Extreme.Mathematics.Generic
         TComplex Divide(TReal left, TComplex right);
     }
 
-    /// <summary>Complex special values.</summary>
+    /// <summary>Complex special values (NaN, infinity) of a complex type over <typeparamref name="TReal"/>.</summary>
     public interface IComplexIeeeOperations<TComplex, TReal>
     {
-        TComplex ComplexNaN { get; }
-        TComplex ComplexInfinity { get; }
-        bool IsComplexInfinity(TComplex value);
     }
 
-    /// <summary>Complex inverse trigonometric functions and functions of real arguments with complex results.</summary>
+    /// <summary>Complex inverse trigonometric functions.</summary>
     public interface IComplexElementaryFunctions<TComplex, TReal>
     {
-        TComplex Sqrt(TReal value);
-        TComplex Acos(TReal value);
-        TComplex Asin(TReal value);
         TComplex Acos(TComplex value);
         TComplex Asin(TComplex value);
         TComplex Atan(TComplex value);

@@ -12,7 +12,6 @@ namespace Extreme.Mathematics.Generic
     {
         public double Zero { get { return 0.0; } }
         public double One { get { return 1.0; } }
-        public double MinValue { get { return double.MinValue; } }
         public double MaxValue { get { return double.MaxValue; } }
         public double NaN { get { return double.NaN; } }
         public double PositiveInfinity { get { return double.PositiveInfinity; } }
