@@ -28,7 +28,14 @@ namespace Extreme.Mathematics.Generic
         public double Divide(double left, double right) { return left / right; }
         public double Reciprocal(double value) { return 1.0 / value; }
         public double Abs(double value) { return Math.Abs(value); }
-        public double ScaleByPowerOfTwo(double value, int exponent) { return value * Math.Pow(2.0, exponent); }
+        public double ScaleByPowerOfTwo(double value, int exponent)
+        {
+            // Scaled in steps, so that a factor beyond the double range does not overflow or vanish
+            // when the result itself is representable.
+            while (exponent > 1000) { value *= Math.Pow(2.0, 1000); exponent -= 1000; }
+            while (exponent < -1000) { value *= Math.Pow(2.0, -1000); exponent += 1000; }
+            return value * Math.Pow(2.0, exponent);
+        }
         public double FromInt32(int n) { return n; }
         public int ToInt32(double value) { return (int)value; }
         public double FromDouble(double value) { return value; }
