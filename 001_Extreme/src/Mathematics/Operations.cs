@@ -67,12 +67,17 @@ namespace Extreme.Mathematics
             return (Func<T, T>)Delegate.CreateDelegate(typeof(Func<T, T>), implementation, method);
         }
 
+        /// <summary>
+        /// The transpose operations that mean something for <typeparamref name="T"/>: all of them for
+        /// a complex type; for a real type conjugation changes nothing, so only Transpose is kept.
+        /// </summary>
+        public static readonly TransposeOperation TransposeMask = complex != null ? TransposeOperation.ConjugateTranspose : TransposeOperation.Transpose;
+
         /// <summary>Gets whether <typeparamref name="T"/> is a real (not complex) type.</summary>
         public static bool IsReal { get { return complex == null; } }
         /// <summary>Gets whether <typeparamref name="T"/> has IEEE special values (NaN, infinities).</summary>
         public static bool SupportsIeee { get { return ieee != null; } }
 
-        public static T MinValue { get { return group.MinValue; } }
         public static T MaxValue { get { return group.MaxValue; } }
         public static T Epsilon { get { return Ieee.Epsilon; } }
         public static T MinPositiveValue { get { return Ieee.MinPositiveValue; } }
