@@ -393,8 +393,8 @@ Public Module Enums
     Public Enum _LineDirection
         Horizontal = 0
         Vertical = 1
-        Diagonal = 2
         Verticle = 1
+        Diagonal = 2
     End Enum
 
     Public Enum _LogBase
@@ -477,32 +477,37 @@ Public Module Enums
         BasePlot = 0
     End Enum
 
+    ''' <summary>
+    ''' Scatter plot subtypes. ScatterPlotType.Initialize also tests the numbers: 15 to 17 start
+    ''' with the regression line, 18 and 23 with the 45-degree line, 19 shows data labels instead of
+    ''' symbols and 22 gets the function symbols.
+    ''' </summary>
     Public Enum _PlotSubType
-        AbsResidvsX = 0
-        BoxCoxLambda = 1
-        CurveFitManyGroups = 2
-        DiagonalLine = 3
-        L_Abbe = 4
-        LagPlot = 5
-        ManyGroups = 6
-        ManyGroupsConnected = 7
-        ManyGroupsTrendLine = 8
-        ManyGroupsTrendLineNoLegend = 9
-        MichaelisMenten = 10
-        NonDetects = 11
-        OneGroup = 12
-        OneGroupConnected = 13
-        OneGroupTrendLine = 14
-        PCA = 15
-        RStudentvsX = 16
-        Radial = 17
-        ResidvsRow = 18
-        ResidvsX = 19
-        ResidvsXwLoess = 20
-        ResidvsXwMdlwLoess = 21
-        RidgeReg = 22
-        SerialCorr = 23
-        VIF = 24
+        OneGroup = 0
+        ManyGroups = 1
+        OneGroupConnected = 2
+        ManyGroupsConnected = 3
+        ResidvsX = 4
+        RStudentvsX = 5
+        ResidvsRow = 6
+        ResidvsXwLoess = 7
+        ResidvsXwMdlwLoess = 8
+        AbsResidvsX = 9
+        SerialCorr = 10
+        LagPlot = 11
+        PCA = 12
+        RidgeReg = 13
+        VIF = 14
+        OneGroupTrendLine = 15
+        ManyGroupsTrendLine = 16
+        ManyGroupsTrendLineNoLegend = 17
+        DiagonalLine = 18
+        Radial = 19
+        BoxCoxLambda = 20
+        NonDetects = 21
+        MichaelisMenten = 22
+        L_Abbe = 23
+        CurveFitManyGroups = 24
     End Enum
 
     Public Enum _POrder
@@ -530,14 +535,18 @@ Public Module Enums
         Titles = 21
     End Enum
 
+    ''' <summary>
+    ''' A list position is cast to this type, so the distributions follow the order in which the
+    ''' probability plot dialog lists them.
+    ''' </summary>
     Public Enum _ProbPlotSubType
         None = 0
         Normal = 1
-        LogNormal = 2
-        Exponential = 3
-        HalfNormal = 4
+        Weibull = 2
+        LogNormal = 3
+        Exponential = 4
         Uniform = 5
-        Weibull = 6
+        HalfNormal = 6
         Gamma = 7
         ChiSquare = 8
         ManyGroups = 9
@@ -545,9 +554,13 @@ Public Module Enums
         FromProcedure = 11
     End Enum
 
+    ''' <summary>
+    ''' 4: the procedure gives summaries with user-entered error bars (PanelFrm sets it for those
+    ''' procedures).
+    ''' </summary>
     Public Enum _ProcDataInputType
-        XYUserEr = 0
-        Summary = 1
+        Summary = 4
+        XYUserEr = 4
     End Enum
 
     Public Enum _PtileSegType
@@ -623,14 +636,14 @@ Public Module Enums
     Public Enum _UserErrorInputType
         None = 0
         Delta = 1
-        ConstantDelta = 2
-        Bounds = 3
-        UpperAndLowerBounds = 4
+        ConstantDelta = 1
+        Bounds = 2
+        UpperAndLowerBounds = 2
     End Enum
 
     Public Enum _VertHort
-        Vertical = 0
-        Horizontal = 1
+        Horizontal = 0
+        Vertical = 1
     End Enum
 
     Public Enum _VertSpacingType
