@@ -659,5 +659,29 @@ Public Module Enums
         No = 0
         Yes = 1
     End Enum
+
+    ''' <summary>
+    ''' The next four are only declared, stored and cast by the files; no member is named in them.
+    ''' </summary>
+    Public Enum _BarStyle
+        None = 0
+    End Enum
+
+    Public Enum _InputType
+        None = 0
+    End Enum
+
+    Public Enum _LineStartType
+        None = 0
+    End Enum
+
+    ''' <summary>
+    ''' Whether a line takes its settings from its parent or its own custom ones.
+    ''' </summary>
+    Public Enum _ParentCustom
+        Parent = 0
+        Custom = 1
+    End Enum
+
 End Module
 End Namespace
