@@ -164,7 +164,7 @@ Friend Module HypothesisMath
                 varianceSum = varianceTerm1 + varianceTerm2
                 degreesOfFreedom = varianceSum / (((varianceTerm1 * varianceTerm1) / (n1 - 1.0#)) + ((varianceTerm2 * varianceTerm2) / (n2 - 1.0#))) * varianceSum
             End If
-            quantile = DistributionFunctions.TInverse(tailAlpha, degreesOfFreedom)
+            quantile = DistributionFunctions.InverseT(tailAlpha, degreesOfFreedom)
         End If
 
         Select Case options.TailType
@@ -337,7 +337,7 @@ Friend Module HypothesisMath
 
         Else
 
-            Select Case options.AltHypothesis
+            Select Case options.AltHypoType
 
                 Case PASS_15.Enums._AltHypo2.OneSided
                     ' With equal means the one-sided test takes tail 2.
