@@ -217,7 +217,7 @@ Partial Module BarChartRenderer
             plotIn.SPL.GraphicsInitType = 2
             ' And does not short-circuit, so both operands are always evaluated.
             If allowDialog And Not ReportSettings.GFormIsEvaluating Then
-                If plotIn.SPL.EditInteractive <> BRAVATRO.Enums._YesNo._No Then
+                If plotIn.SPL.EditInteractive <> BRAVATRO.Enums._YesNo.No Then
                     With AppContext.ChartFormFactory.GetBarChartForm().PlotIn
                         AppContext.ChartFormFactory.GetBarChartForm().FormType = formType
                         AppContext.ChartFormFactory.GetBarChartForm().BarChart.PlotType = plotType
