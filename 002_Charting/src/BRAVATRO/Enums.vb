@@ -12,7 +12,7 @@ Public Module Enums
     End Enum
 
     Public Enum _ActiveType
-        Active = 0
+        Active = 1
     End Enum
 
     Public Enum _AltHypo
@@ -397,8 +397,11 @@ Public Module Enums
         Diagonal = 2
     End Enum
 
+    ''' <summary>
+    ''' The log base is the id plus 2 (ChartHelpers reads it so), so base 10 has id 8.
+    ''' </summary>
     Public Enum _LogBase
-        Ten = 0
+        Ten = 8
     End Enum
 
     Public Enum _NumberFormat
