@@ -45,8 +45,11 @@ Public Module Enums
         Y = 1
     End Enum
 
+    ''' <summary>
+    ''' 1 is the unit type the other charts' axes start with.
+    ''' </summary>
     Public Enum _AxisRefUnitType
-        PerVert = 0
+        PerVert = 1
     End Enum
 
     Public Enum _BarFillDirection
@@ -55,8 +58,11 @@ Public Module Enums
         Down = 2
     End Enum
 
+    ''' <summary>
+    ''' 10 is the legend position every other chart starts with.
+    ''' </summary>
     Public Enum _BarLegendPosition
-        TopRight = 0
+        TopRight = 10
     End Enum
 
     Public Enum _BarOrDot
@@ -290,9 +296,13 @@ Public Module Enums
         SameAxis = 2
     End Enum
 
+    ''' <summary>
+    ''' Reference marks of an axis: 0 counts them automatically, 1 takes the count given (one
+    ''' interval gives none).
+    ''' </summary>
     Public Enum _GridType
-        None = 0
-        Auto = 1
+        Auto = 0
+        None = 1
     End Enum
 
     Public Enum _HistoPlotSubType
