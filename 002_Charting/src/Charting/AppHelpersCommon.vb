@@ -100,10 +100,6 @@ Partial Module AppHelpers
         Return Truncate(text, maxLength)
     End Function
 
-    Public Function Left(ByVal text As String, ByVal maxLength As Integer) As String
-        Return Truncate(text, maxLength)
-    End Function
-
     ''' <summary>text cut to maxLength characters, the last three of them "..." when it is cut.</summary>
     Public Function Ellipsis(ByVal text As String, ByVal maxLength As Integer) As String
         If text Is Nothing Then Return ""

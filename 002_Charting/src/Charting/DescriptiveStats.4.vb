@@ -137,7 +137,7 @@ Partial Friend NotInheritable Class DescriptiveStats
                 Next nameIndex
 
                 table(row, labelCol) = "Number of Groups"
-                table(row, valueCol) = CStr(_currentItem.GroupCount) & ":" & AppHelpers.Left(Temp7, 65) & ""
+                table(row, valueCol) = CStr(_currentItem.GroupCount) & ":" & Microsoft.VisualBasic.Left(Temp7, 65) & ""
 
                 row = row + 1
                 table(row, labelCol) = "Groups Per Subject"

@@ -12,7 +12,7 @@ End Class
 
 ''' <summary>A panel outlined by a one-pixel blue border.</summary>
 Public Class PanelBlueBorder
-    Inherits Panel
+    Inherits PanelNC
 
     Public Sub New()
         SetStyle(ControlStyles.ResizeRedraw, True)
