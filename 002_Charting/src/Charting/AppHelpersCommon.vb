@@ -149,6 +149,74 @@ Partial Module AppHelpers
 
 #End Region
 
+#Region "Lists"
+
+    ''' <summary>Adds items(first) to items(last) to list, after what it holds.</summary>
+    Public Sub AddDataToDataVarListBoxReal(ByVal list As ListBox, ByVal items() As String, ByVal first As Integer, ByVal last As Integer)
+        If items Is Nothing Then Exit Sub
+        For i As Integer = Math.Max(first, 0) To Math.Min(last, UBound(items))
+            list.Items.Add(items(i))
+        Next i
+    End Sub
+
+    ''' <summary>Fills list with items(first) to items(last) only.</summary>
+    Public Sub MakeList(ByVal list As ListBox, ByVal items() As String, ByVal first As Integer, ByVal last As Integer)
+        list.BeginUpdate()
+        list.Items.Clear()
+        AddDataToDataVarListBoxReal(list, items, first, last)
+        list.EndUpdate()
+    End Sub
+
+    Public Sub LoadSortedValues(ByVal list As ListBox, ByVal items() As String, ByVal first As Integer, ByVal last As Integer)
+        MakeList(list, items, first, last)
+    End Sub
+
+    ''' <summary>Adds count texts to combo, texts(first) onwards.</summary>
+    Public Sub MakeCombo(ByVal combo As ComboBox, ByVal texts() As String, ByVal first As Integer, ByVal count As Integer)
+        If texts Is Nothing Then Exit Sub
+        For i As Integer = first To Math.Min(first + count - 1, UBound(texts))
+            combo.Items.Add(texts(i))
+        Next i
+    End Sub
+
+    ''' <summary>The index of the last item that can be seen whole in list.</summary>
+    Public Function LastVisibleIndex(ByVal list As ListBox) As Integer
+        Dim rows As Integer = Math.Max(list.ClientSize.Height \ Math.Max(list.ItemHeight, 1), 1)
+        Return Math.Min(list.TopIndex + rows - 1, list.Items.Count - 1)
+    End Function
+
+    ''' <summary>Shows list's items in columns columns that share its width.</summary>
+    Public Sub SetListBoxColumns(ByVal list As ListBox, ByVal columns As Integer)
+        If columns < 1 Then columns = 1
+        list.MultiColumn = True
+        list.ColumnWidth = Math.Max(list.ClientSize.Width \ columns, 1)
+    End Sub
+
+    ''' <summary>Scrolls view so that item index, just selected, can be seen.</summary>
+    Public Sub ListViewSelected(ByVal index As Integer, ByVal view As ListView)
+        If index >= 0 AndAlso index < view.Items.Count Then view.EnsureVisible(index)
+    End Sub
+
+    ''' <summary>
+    ''' Makes the values in list distinct at decimals decimal places: each number is rounded to them
+    ''' and a value already listed is dropped (the first one stays where it was). Text stays as it is.
+    ''' </summary>
+    Public Sub CreateUniqueNumericArray(ByVal list As ListBox, ByVal decimals As Integer)
+        Dim seen As New HashSet(Of String)
+        Dim kept As New List(Of Object)
+        For Each item As Object In list.Items
+            Dim value As Object = item
+            If IsNumeric(item) Then value = Math.Round(CDbl(item), Math.Min(Math.Max(decimals, 0), 15))
+            If seen.Add(CStr(value)) Then kept.Add(value)
+        Next
+        list.BeginUpdate()
+        list.Items.Clear()
+        list.Items.AddRange(kept.ToArray())
+        list.EndUpdate()
+    End Sub
+
+#End Region
+
 #Region "Bootstrap samples"
 
     ''' <summary>
