@@ -236,9 +236,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (startColumn < 0 || startColumn >= matrix.ColumnCount)
                 throw new ArgumentOutOfRangeException("startColumn");
             if (startRow + dimension > matrix.RowCount)
-                throw new ArgumentException(Strings.DimensionMismatchNotEnoughRows);
+                throw new ArgumentException(StringResources.GetString("dimensionMismatchNotEnoughRows"));
             if (startColumn + dimension > matrix.ColumnCount)
-                throw new ArgumentException(Strings.DimensionMismatchNotEnoughColumns);
+                throw new ArgumentException(StringResources.GetString("dimensionMismatchNotEnoughColumns"));
 
             // A shared array cannot have its diagonal adjusted, so a reused block is refused
             // unless every diagonal element equals its own conjugate.
@@ -306,9 +306,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (startColumn < 0 || startColumn >= matrix.ColumnCount)
                 throw new ArgumentOutOfRangeException("startColumn");
             if (startRow + dimension > matrix.RowCount)
-                throw new ArgumentException(Strings.DimensionMismatchNotEnoughRows);
+                throw new ArgumentException(StringResources.GetString("dimensionMismatchNotEnoughRows"));
             if (startColumn + dimension > matrix.ColumnCount)
-                throw new ArgumentException(Strings.DimensionMismatchNotEnoughColumns);
+                throw new ArgumentException(StringResources.GetString("dimensionMismatchNotEnoughColumns"));
 
             // Starts from a zero-filled column-major array of dimension*dimension elements, so the
             // unused triangle holds zeros.
@@ -1353,7 +1353,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // A plain transpose is handled by the base class.
             if (transpose == TransposeOperation.Transpose)
                 return base.MultiplyAsLeftCore(transpose, right, result);
-            LinearOperator<T>.CheckCompatibility(this, right, transpose, result);
+            ThrowHelper.CheckProductDimensions(this, right, transpose, result);
             var denseRight = right.AsDenseVector();
             var denseResult = result as DenseVector<T>;
             if (denseResult == null)
@@ -1397,7 +1397,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         {
             // Computes leftFactor times left plus productFactor times A times rightFactor. The
             // transpose argument is checked but not otherwise applied.
-            LinearOperator<T>.CheckCompatibility(this, rightFactor, transpose, result);
+            ThrowHelper.CheckProductDimensions(this, rightFactor, transpose, result);
             var denseV = rightFactor.AsDenseVector();
             var denseW = result as DenseVector<T>;
             // With no dense result, the kernel writes into the dense form of left, which may be
@@ -1436,7 +1436,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </summary>
         public override CholeskyDecomposition<T> GetCholeskyDecomposition(bool overwriteMatrix)
         {
-            return DecompositionFactory<T>.Instance.CreateCholeskyDecomposition(this, overwriteMatrix);
+            return DecompositionFactory<T>.Instance.CreateCholesky(this, overwriteMatrix);
         }
 
         /// <summary>
@@ -1444,12 +1444,12 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </summary>
         public override IndefiniteDecomposition<T> GetHermitianIndefiniteDecomposition(bool overwriteMatrix)
         {
-            return DecompositionFactory<T>.Instance.CreateHermitianIndefiniteDecomposition(this, overwriteMatrix);
+            return DecompositionFactory<T>.Instance.CreateHermitianIndefinite(this, overwriteMatrix);
         }
 
         public override EigenvalueDecomposition<T> GetEigenvalueDecomposition(bool overwriteMatrix)
         {
-            return DecompositionFactory<T>.Instance.CreateEigenvalueDecomposition(this, overwriteMatrix);
+            return DecompositionFactory<T>.Instance.CreateEigenvalue(this, overwriteMatrix);
         }
 
         /// <summary>
@@ -1458,7 +1458,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </summary>
         public override Vector<T> SolveInto(TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
         {
-            LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
+            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
             var chol = GetCholeskyDecomposition();
             if (chol.TryDecompose())
                 return chol.SolveInto(operation, rightHandSide, result);
@@ -1472,7 +1472,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </summary>
         public override Matrix<T> SolveInto(TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
         {
-            LinearOperator<T>.CheckNotNull(rightHandSide, "rightHandSide");
+            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
             var chol = GetCholeskyDecomposition();
             if (chol.TryDecompose())
                 return chol.SolveInto(operation, rightHandSide, result);

@@ -157,7 +157,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // Only the first min(rows, columns) entries are touched by the reflectors, so a
             // shorter vector cannot be transformed.
             if (vector.Length < Math.Min(BaseMatrix.ColumnCount, BaseMatrix.RowCount))
-                throw Vector<T>.Error.DimensionMismatch("vector");
+                throw new DimensionMismatchException(DimensionType.Length, "vector");
 
             Decompose();
 
@@ -225,7 +225,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (side == MatrixOperationSide.Left)
             {
                 if (matrix.RowCount != BaseMatrix.RowCount)
-                    throw Matrix.Error.RowDimensionMismatch("matrix");
+                    throw new DimensionMismatchException(DimensionType.Row, "matrix", DimensionType.Row);
                 return OrthogonalFactor.SolveInto(
                     operation ^ TransposeOperation.ConjugateTranspose, matrix, matrix).AsDenseMatrix();
             }
@@ -408,7 +408,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Vector<T> SolveInto(TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
         {
             EnsureNotDisposed();
-            LinearOperator<T>.VerifyNonNull(rightHandSide, "rightHandSide");
+            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
             
             if (BaseMatrix.RowCount != rightHandSide.Length)
                 throw new DimensionMismatchException(
@@ -476,10 +476,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Matrix<T> SolveInto(TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
         {
             this.EnsureNotDisposed();
-            LinearOperator<T>.VerifyNonNull(rightHandSide, "rightHandSide");
+            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
 
             if (this.BaseMatrix.RowCount != rightHandSide.RowCount)
-                throw Matrix.Error.RowDimensionMismatch("rightHandSide");
+                throw new DimensionMismatchException(DimensionType.Row, "rightHandSide", DimensionType.Row);
 
             this.Decompose();
 
@@ -600,7 +600,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </returns>
         public DenseVector<T> LeastSquaresSolve(Vector<T> rightHandSide)
         {
-            LinearOperator<T>.VerifyNonNull(rightHandSide, "rightHandSide");
+            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
 
             if (rightHandSide.Length != BaseMatrix.RowCount)
                 throw new DimensionMismatchException(
@@ -626,7 +626,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </returns>
         public DenseVector<T> LeastSquaresSolve(DenseVector<T> rightHandSide, bool overwrite)
         {
-            LinearOperator<T>.VerifyNonNull(rightHandSide, "rightHandSide");
+            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
             DenseVector<T> result;
             if (rightHandSide.Length != BaseMatrix.RowCount)
                 throw new DimensionMismatchException(
