@@ -368,6 +368,24 @@ Partial Module FormatHelpers
         format = format & If(spaceBefore, " ", "") & If(lowerCaseE, "e+00", "E+00")
     End Sub
 
+    ''' <summary>
+    ''' The format a setting names for a kind of result; an empty setting gives the general format
+    ''' FormatNumber knows, at Double precision when isDouble, else at Single precision.
+    ''' </summary>
+    Public Function GetNumberFormat(ByVal setting As Object, ByVal isDouble As Boolean) As String
+        Dim text As String = If(setting Is Nothing OrElse IsDBNull(setting), "", CStr(setting).Trim())
+        If text <> "" Then Return text
+        Return If(isDouble, StringTable2.GetText(2547), StringTable2.GetText(166492))
+    End Function
+
+    Public Function DecimalFormat(ByVal setting As Object, ByVal isDouble As Boolean) As String
+        Return GetNumberFormat(setting, isDouble)
+    End Function
+
+    Public Function FormatString(ByVal setting As Object, ByVal isDouble As Boolean) As String
+        Return GetNumberFormat(setting, isDouble)
+    End Function
+
 #End Region
 
 End Module
