@@ -59,6 +59,15 @@ Partial Module AppHelpers
         form.Activate()
     End Sub
 
+    Public Sub UpdateForm(ByRef form As Form)
+        ShowForm(form)
+    End Sub
+
+    ''' <summary>Shows form as a dialog, after its fields are set, and waits until it closes.</summary>
+    Public Function InitializeForm(ByVal form As Form) As DialogResult
+        Return form.ShowDialog()
+    End Function
+
 #Region "Text for labels"
 
     ''' <summary>The first maxLength characters of text (all of it when shorter); Nothing gives "".</summary>

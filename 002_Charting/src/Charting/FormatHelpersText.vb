@@ -45,6 +45,11 @@ Partial Module FormatHelpers
         Return text.Replace(find, If(replacement, ""))
     End Function
 
+    ''' <summary>The four-argument form fills a template field, as ReplaceField.</summary>
+    Public Function ReplaceText(ByVal text As String, ByVal placeholder As String, ByVal value As String, ByVal suffix As String) As String
+        Return ReplaceField(text, placeholder, value, suffix)
+    End Function
+
     Public Function FU_ReplaceCharInStr2(ByVal text As String, ByVal find As String, ByVal replacement As String) As String
         Return ReplaceText(text, find, replacement)
     End Function
@@ -131,6 +136,14 @@ Partial Module FormatHelpers
     End Sub
 
     Public Sub CleanText(ByRef text As String, ByVal part As String)
+        RemoveText(text, part)
+    End Sub
+
+    Public Sub CheckSet(ByRef text As String, ByVal part As String)
+        RemoveText(text, part)
+    End Sub
+
+    Public Sub AssignStringCode(ByRef text As String, ByVal part As String)
         RemoveText(text, part)
     End Sub
 
