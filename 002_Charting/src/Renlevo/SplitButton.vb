@@ -50,13 +50,14 @@ Public Class DropDownWithText
     ''' chosen, custom when the custom button is chosen.
     ''' </summary>
     Friend Function BuildPanel(ByVal pick As Action(Of Integer), ByVal custom As Action) As Panel
+        FitButtons()
         Dim panel As New Panel With {.BackColor = SystemColors.Window}
         Dim y As Integer = 0
         Dim cols As Integer = Math.Max(ColumnCount, 1)
         Dim texts() As String = If(ButtonTextString, "").Split(New String() {"|", vbCrLf, vbLf}, StringSplitOptions.None)
         Dim cellW As Integer = 0, cellH As Integer = 0
         Dim i As Integer
-        For i = 1 To Math.Min(ButtonCount, B.Length - 1)
+        For i = 1 To ButtonCount
             Dim img As Image = B(i).Image
             cellW = Math.Max(cellW, If(ButtonWidth > 0, ButtonWidth, If(img Is Nothing, 24, img.Width)))
             cellH = Math.Max(cellH, If(ButtonHeight > 0, ButtonHeight, If(img Is Nothing, 24, img.Height)))
@@ -83,7 +84,7 @@ Public Class DropDownWithText
             End If
         End If
 
-        For i = 1 To Math.Min(ButtonCount, B.Length - 1)
+        For i = 1 To ButtonCount
             Dim number As Integer = i
             Dim text As String = If(B(i).Text, If(i - 1 < texts.Length, texts(i - 1), ""))
             Dim btn As New Button With {.Name = "DDWT_B" & i, .Image = B(i).Image, .Text = text, .ImageAlign = ButtonImageAlignment,
@@ -95,7 +96,7 @@ Public Class DropDownWithText
             AddHandler btn.Click, Sub() pick(number)
             panel.Controls.Add(btn)
         Next
-        If ButtonCount > 0 Then y += ((Math.Min(ButtonCount, B.Length - 1) + cols - 1) \ cols) * cellH
+        If ButtonCount > 0 Then y += ((ButtonCount + cols - 1) \ cols) * cellH
 
         If CustomButtonShow Then
             Dim cbtn As New Button With {.Name = "DDWT_Custom", .Text = CustomButtonText, .TextAlign = CustomButtonImageAlign,
