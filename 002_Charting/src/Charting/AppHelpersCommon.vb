@@ -352,6 +352,11 @@ Partial Module AppHelpers
         Return pixels * 1440.0 / ScreenDpi(False)
     End Function
 
+    ''' <summary>A height in screen pixels (a font's line height) in inches of the page.</summary>
+    Public Function ToPageUnits(ByVal pixels As Double) As Double
+        Return pixels / ScreenDpi(True)
+    End Function
+
 #End Region
 
 End Module
