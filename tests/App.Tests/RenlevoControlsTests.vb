@@ -46,3 +46,20 @@ Public Class ReportTemplateTests
         Assert.Equal("n1=12;, n2=7, again 12;", footnote)
     End Sub
 End Class
+
+Public Class DeepCopyTests
+    Private Class Holder
+        Public Values() As Double
+        Public Self As Holder
+    End Class
+
+    <Fact>
+    Public Sub DeepCopyCopiesArraysInsideAndKeepsCycles()
+        Dim original As New Holder With {.Values = New Double() {1, 2}}
+        original.Self = original
+        Dim copy = CType(Charting.AppHelpers.DeepCopy(original), Holder)
+        copy.Values(0) = 9
+        Assert.Equal(1.0, original.Values(0))
+        Assert.Same(copy, copy.Self)
+    End Sub
+End Class

@@ -265,7 +265,8 @@ Partial Module AppHelpers
 
     ''' <summary>
     ''' A copy of source that shares nothing changeable with it: arrays, structures and objects
-    ''' inside it are copied as well (an object met twice is copied once).
+    ''' inside it are copied as well (an object met twice is copied once). Controls, fonts, images
+    ''' and streams inside are not copied.
     ''' </summary>
     Public Function DeepCopy(ByVal source As Object) As Object
         Return CopyValue(source, New Dictionary(Of Object, Object)(New ReferenceComparer()))
@@ -280,6 +281,8 @@ Partial Module AppHelpers
         Dim t As Type = source.GetType()
         If t.IsPrimitive OrElse t.IsEnum OrElse TypeOf source Is String OrElse TypeOf source Is Decimal OrElse
            TypeOf source Is Date OrElse TypeOf source Is Type OrElse TypeOf source Is [Delegate] Then Return source
+        ' Controls, fonts, images and streams stand for shared resources: the copy refers to the same one.
+        If TypeOf source Is MarshalByRefObject Then Return source
         If Not t.IsValueType Then
             Dim done As Object = Nothing
             If copies.TryGetValue(source, done) Then Return done
