@@ -82,18 +82,18 @@ Namespace Charting
         Public Structure DendroStructure
             Implements System.ICloneable
             Public Version As Integer
-            Public Axis() As PlotSettingsTypes.AxisParmsType
+            Public Axis() As ChartStructures.AxisParmsType
             Public Dendro As DendroParmsStructure
-            Public DendroLimits As PlotSettingsTypes.DataLimitsDendroType
-            Public ExtraLines() As PlotSettingsTypes.ExtraLineStructure
-            Public ExtraLineAddEnds() As PlotSettingsTypes.LineAddEndsType
-            Public ExtraSymbols As PlotSettingsTypes.SymbolGroupsStructure
-            Public GridLine1(), GridLine2() As PlotSettingsTypes.Line1Type
-            Public Line() As PlotSettingsTypes.ActiveLineStructure
-            Public Labs As PlotSettingsTypes.TitlesStructure
-            Public Legend As PlotSettingsTypes.LegendType
-            Public LegendBP As PlotSettingsTypes.LegendBPType
-            Public Meta As PlotSettingsTypes.MetaType
+            Public DendroLimits As ChartStructures.DataLimitsDendroType
+            Public ExtraLines() As ChartStructures.ExtraLineStructure
+            Public ExtraLineAddEnds() As ChartStructures.LineAddEndsType
+            Public ExtraSymbols As ChartStructures.SymbolGroupsStructure
+            Public GridLine1(), GridLine2() As ChartStructures.Line1Type
+            Public Line() As ChartStructures.ActiveLineStructure
+            Public Labs As ChartStructures.TitlesStructure
+            Public Legend As ChartStructures.LegendType
+            Public LegendBP As ChartStructures.LegendBPType
+            Public Meta As ChartStructures.MetaType
             Public MF As Metafile
             Public MFName As String
             Public NumExtraLines As Integer
@@ -105,7 +105,7 @@ Namespace Charting
             'Order(i) = j: If active line i is plotted in step j
             '            (used to set NumOrder, NumSyms, NumSymRefs)
             Public Order() As Integer
-            Public PlotData As PlotSettingsTypes.PlotDataType
+            Public PlotData As ChartStructures.PlotDataType
             Public NumObjects As Integer
             Public ObjOrder() As Integer
 
@@ -119,19 +119,19 @@ Namespace Charting
                     iMax = Axis.GetUpperBound(0)
                     ReDim copy.Axis(iMax)
                     For i = 0 To iMax
-                        copy.Axis(i) = CType(Axis(i).Clone(), PlotSettingsTypes.AxisParmsType)
+                        copy.Axis(i) = CType(Axis(i).Clone(), ChartStructures.AxisParmsType)
                     Next i
                 End If
                 ' These members are cloned without a Nothing check, so they must not be Nothing
                 ' when Clone runs.
                 copy.Dendro = CType(Dendro.Clone, DendroParmsStructure)
-                copy.DendroLimits = CType(DendroLimits.Clone, PlotSettingsTypes.DataLimitsDendroType)
+                copy.DendroLimits = CType(DendroLimits.Clone, ChartStructures.DataLimitsDendroType)
                 If Not (ExtraLines Is Nothing) Then
                     Dim iMax As Integer
                     iMax = ExtraLines.GetUpperBound(0)
                     ReDim copy.ExtraLines(iMax)
                     For i = 0 To iMax
-                        copy.ExtraLines(i) = CType(ExtraLines(i).Clone(), PlotSettingsTypes.ExtraLineStructure)
+                        copy.ExtraLines(i) = CType(ExtraLines(i).Clone(), ChartStructures.ExtraLineStructure)
                     Next i
                 End If
                 If Not (ExtraLineAddEnds Is Nothing) Then
@@ -139,16 +139,16 @@ Namespace Charting
                     iMax = ExtraLineAddEnds.GetUpperBound(0)
                     ReDim copy.ExtraLineAddEnds(iMax)
                     For i = 0 To iMax
-                        copy.ExtraLineAddEnds(i) = CType(ExtraLineAddEnds(i).Clone(), PlotSettingsTypes.LineAddEndsType)
+                        copy.ExtraLineAddEnds(i) = CType(ExtraLineAddEnds(i).Clone(), ChartStructures.LineAddEndsType)
                     Next i
                 End If
-                copy.ExtraSymbols = CType(ExtraSymbols.Clone, PlotSettingsTypes.SymbolGroupsStructure)
+                copy.ExtraSymbols = CType(ExtraSymbols.Clone, ChartStructures.SymbolGroupsStructure)
                 If Not (GridLine1 Is Nothing) Then
                     Dim iMax As Integer
                     iMax = GridLine1.GetUpperBound(0)
                     ReDim copy.GridLine1(iMax)
                     For i = 0 To iMax
-                        copy.GridLine1(i) = CType(GridLine1(i).Clone(), PlotSettingsTypes.Line1Type)
+                        copy.GridLine1(i) = CType(GridLine1(i).Clone(), ChartStructures.Line1Type)
                     Next i
                 End If
                 If Not (GridLine2 Is Nothing) Then
@@ -156,7 +156,7 @@ Namespace Charting
                     iMax = GridLine2.GetUpperBound(0)
                     ReDim copy.GridLine2(iMax)
                     For i = 0 To iMax
-                        copy.GridLine2(i) = CType(GridLine2(i).Clone(), PlotSettingsTypes.Line1Type)
+                        copy.GridLine2(i) = CType(GridLine2(i).Clone(), ChartStructures.Line1Type)
                     Next i
                 End If
                 If Not (Line Is Nothing) Then
@@ -164,13 +164,13 @@ Namespace Charting
                     iMax = Line.GetUpperBound(0)
                     ReDim copy.Line(iMax)
                     For i = 0 To iMax
-                        copy.Line(i) = CType(Line(i).Clone(), PlotSettingsTypes.ActiveLineStructure)
+                        copy.Line(i) = CType(Line(i).Clone(), ChartStructures.ActiveLineStructure)
                     Next i
                 End If
-                copy.Labs = CType(Labs.Clone, PlotSettingsTypes.TitlesStructure)
-                copy.Legend = CType(Legend.Clone, PlotSettingsTypes.LegendType)
-                copy.LegendBP = CType(LegendBP.Clone, PlotSettingsTypes.LegendBPType)
-                copy.Meta = CType(Meta.Clone, PlotSettingsTypes.MetaType)
+                copy.Labs = CType(Labs.Clone, ChartStructures.TitlesStructure)
+                copy.Legend = CType(Legend.Clone, ChartStructures.LegendType)
+                copy.LegendBP = CType(LegendBP.Clone, ChartStructures.LegendBPType)
+                copy.Meta = CType(Meta.Clone, ChartStructures.MetaType)
                 ' The Metafile is not copied. The copy and the original hold the same object, so
                 ' disposing or changing it through one affects the other.
                 copy.MF = MF
@@ -184,7 +184,7 @@ Namespace Charting
                 If Not (Order Is Nothing) Then
                     copy.Order = CType(Order.Clone, Integer())
                 End If
-                copy.PlotData = CType(PlotData.Clone, PlotSettingsTypes.PlotDataType)
+                copy.PlotData = CType(PlotData.Clone, ChartStructures.PlotDataType)
                 copy.NumObjects = NumObjects
                 If Not (ObjOrder Is Nothing) Then
                     copy.ObjOrder = CType(ObjOrder.Clone, Integer())

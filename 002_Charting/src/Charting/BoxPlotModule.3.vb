@@ -3,7 +3,7 @@ Partial Module BoxPlotModule
 
 #Region "Box Plot"
 
-    Public Sub PopulatePlotData(ByRef d As PlotSettingsTypes.DataLimitsType, ByRef e As BoxPlotInStructure, ByVal g As BRAVATRO.Enums._ProcDataInputType)
+    Public Sub PopulatePlotData(ByRef d As ChartStructures.DataLimitsType, ByRef e As BoxPlotInStructure, ByVal g As BRAVATRO.Enums._ProcDataInputType)
 
         Dim i, n As Integer
 
@@ -53,7 +53,7 @@ Partial Module BoxPlotModule
         Next
 
         ' Rows are 1-based, so slot 0 stays unused.
-        e.XYData = New PlotSettingsTypes.PlotArrayType(e.SPL.NumRows) {}
+        e.XYData = New ChartStructures.PlotArrayType(e.SPL.NumRows) {}
         Dim j As Integer = 0
 
         Dim ee As Integer = 0
@@ -85,7 +85,7 @@ Partial Module BoxPlotModule
         Next gg
 
         If d.Custom = 1 Then ' 'Custom' means that the user wants to set his own plot ranges instead of using the default.
-            Dim Axis As PlotSettingsTypes.AxisParmsType
+            Dim Axis As ChartStructures.AxisParmsType
             Axis.Ref.MinPlot = d.YMin
             Axis.Ref.MaxPlot = d.YMax
             Axis.Scale = 1

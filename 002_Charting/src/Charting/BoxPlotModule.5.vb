@@ -121,19 +121,19 @@ Partial Module BoxPlotModule
 
     Sub LayoutLegendEntries(ByVal apass As Integer, _
                             ByRef NumLines As Integer, _
-                            ByRef Legend As PlotSettingsTypes.LegendType, _
-                            ByRef ExtraLines() As PlotSettingsTypes.ExtraLineStructure, _
-                            ByRef Line() As PlotSettingsTypes.ActiveLineStructure, _
+                            ByRef Legend As ChartStructures.LegendType, _
+                            ByRef ExtraLines() As ChartStructures.ExtraLineStructure, _
+                            ByRef Line() As ChartStructures.ActiveLineStructure, _
                             ByRef g As Graphics)
 
-        Dim abc_Title As PlotSettingsTypes.TextLineStructure
+        Dim abc_Title As ChartStructures.TextLineStructure
         Dim TitleWidth As Single
         Dim TitleHeight As Single
         Dim TW As Single
         Dim TH As Single
-        Dim GT As PlotSettingsTypes.LineGroupsStructure
+        Dim GT As ChartStructures.LineGroupsStructure
 
-        Dim ltitle As PlotSettingsTypes.TextLineStructure 'used for temporary fonts
+        Dim ltitle As ChartStructures.TextLineStructure 'used for temporary fonts
         Dim LineWidth As Single
         Dim VertSpace As Single
         Dim icont As Integer
@@ -186,22 +186,22 @@ Partial Module BoxPlotModule
                     End If
                     'Check on title
                     If .CustomTitle = 1 Then
-                        abc_Title = CType(.Title.Clone(), PlotSettingsTypes.TextLineStructure)
+                        abc_Title = CType(.Title.Clone(), ChartStructures.TextLineStructure)
                     End If
 
                     If i <= NumLines Then
                         ' The line groups are cloned so the legend can override width and Grp
                         ' without changing the plotted line.
-                        GT = CType(Line(i).Line.Clone(), PlotSettingsTypes.LineGroupsStructure)
+                        GT = CType(Line(i).Line.Clone(), ChartStructures.LineGroupsStructure)
                     Else
-                        GT = CType(ExtraLines(i - NumLines).Line.Clone(), PlotSettingsTypes.LineGroupsStructure)
+                        GT = CType(ExtraLines(i - NumLines).Line.Clone(), ChartStructures.LineGroupsStructure)
                     End If
 
                     'Set Default Font Attributes
                     If .CustomFont = 0 Then
                         ' Without a custom font the entry uses the defaults held in VLab(0). Only
                         ' the text itself always comes from this entry.
-                        ltitle = CType(Legend.VLab(0).TxT.Clone(), PlotSettingsTypes.TextLineStructure)
+                        ltitle = CType(Legend.VLab(0).TxT.Clone(), ChartStructures.TextLineStructure)
 
                         Select Case Legend.VLabColorSource
                             Case 0
@@ -215,7 +215,7 @@ Partial Module BoxPlotModule
                         End Select
 
                     Else
-                        ltitle = CType(.TxT.Clone(), PlotSettingsTypes.TextLineStructure)
+                        ltitle = CType(.TxT.Clone(), ChartStructures.TextLineStructure)
                     End If
 
                     If .CustomLayout = 0 Then

@@ -130,7 +130,7 @@ Partial Module BoxPlotModule
 
 		End Sub
 
-		Public Sub ComputeAxisScale(ByVal Renamed As Integer, ByRef RxAxis As PlotSettingsTypes.AxisParmsType, ByVal Rfinp As PlotSettingsTypes.SpInParmsType, ByRef Rgr As Graphics, Optional ByVal DoGrp2 As Boolean = False)
+		Public Sub ComputeAxisScale(ByVal Renamed As Integer, ByRef RxAxis As ChartStructures.AxisParmsType, ByVal Rfinp As ChartStructures.SpInParmsType, ByRef Rgr As Graphics, Optional ByVal DoGrp2 As Boolean = False)
 
 			Dim NDx As Integer
 			Dim lev1, lev2 As Single
@@ -282,7 +282,7 @@ Partial Module BoxPlotModule
 
 		End Sub
 
-		Public Sub ComputeBoxPlotStatistics(ByVal RbpparmsS As BoxPlotParmsStructure, ByVal Rx() As Double, ByVal SortIndex() As Integer, ByVal Rgrp() As Integer, ByRef Rstats() As PlotSettingsTypes.FiveNumberSummaryType, ByRef Rptile As PTileStructure, ByRef Rerrb As ErrorBarStructure)
+		Public Sub ComputeBoxPlotStatistics(ByVal RbpparmsS As BoxPlotParmsStructure, ByVal Rx() As Double, ByVal SortIndex() As Integer, ByVal Rgrp() As Integer, ByRef Rstats() As ChartStructures.FiveNumberSummaryType, ByRef Rptile As PTileStructure, ByRef Rerrb As ErrorBarStructure)
 
 			Dim LI, U, Qn, LFence, UFence, PipN, Dif, XMean, Dev, SumxSumSqrs, XMax, XMin As Double
 			Dim QHi, QHiSevere, QLo, QLoSevere As Double
@@ -431,7 +431,7 @@ Partial Module BoxPlotModule
 
 		End Sub
 
-		Public Sub ApplySummaryStatistics(ByVal RbpparmsS As BoxPlotParmsStructure, ByVal RosX() As Double, ByVal RosHigh() As Double, ByVal RosLow() As Double, ByVal Idx() As Integer, ByVal Rgrp() As Integer, ByRef RerrB As ErrorBarStructure, ByRef Rstats() As PlotSettingsTypes.FiveNumberSummaryType)
+		Public Sub ApplySummaryStatistics(ByVal RbpparmsS As BoxPlotParmsStructure, ByVal RosX() As Double, ByVal RosHigh() As Double, ByVal RosLow() As Double, ByVal Idx() As Integer, ByVal Rgrp() As Integer, ByRef RerrB As ErrorBarStructure, ByRef Rstats() As ChartStructures.FiveNumberSummaryType)
 			'====================================================================================================================================================================================================
 			' Summary for no raw data; this sub sets up a five number summary from the supplied mean, high and low values
 			'====================================================================================================================================================================================================

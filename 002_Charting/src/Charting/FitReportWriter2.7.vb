@@ -5,7 +5,7 @@ Namespace Charting
 Partial Friend NotInheritable Class FitReportWriter2
 
 
-    Private Sub ShowResidualPlotRaw(ByVal residType As Integer, ByVal settingIndex As Integer, ByVal editIndex As Integer, ByRef fit As FitModels.CFitType, ByVal yLabel As String)
+    Private Sub ShowResidualPlotRaw(ByVal residType As Integer, ByVal settingIndex As Integer, ByVal editIndex As Integer, ByRef fit As CurveFit.CFitType, ByVal yLabel As String)
         Dim row As Integer
         Dim spParms As SpInParmsType
         Dim count As Integer
@@ -103,7 +103,7 @@ Partial Friend NotInheritable Class FitReportWriter2
     End Sub
 
 
-    Private Sub ShowResidualPlotScaled(ByVal settingIndex As Integer, ByVal editIndex As Integer, ByRef fit As FitModels.CFitType)
+    Private Sub ShowResidualPlotScaled(ByVal settingIndex As Integer, ByVal editIndex As Integer, ByRef fit As CurveFit.CFitType)
         Dim count As Integer
         Dim spParms As SpInParmsType
         Dim row As Integer
@@ -198,7 +198,7 @@ Partial Friend NotInheritable Class FitReportWriter2
     End Sub
 
 
-    Private Sub ShowResidualPlotTransformed(ByVal settingIndex As Integer, ByVal editIndex As Integer, ByRef fit As FitModels.CFitType)
+    Private Sub ShowResidualPlotTransformed(ByVal settingIndex As Integer, ByVal editIndex As Integer, ByRef fit As CurveFit.CFitType)
         Dim spParms As SpInParmsType
         Dim row As Integer
 
@@ -278,7 +278,7 @@ Partial Friend NotInheritable Class FitReportWriter2
 
     End Sub
 
-    Private Sub ShowNormalProbabilityPlot(ByVal settingIndex As Integer, ByVal editIndex As Integer, ByRef fit As FitModels.CFitType)
+    Private Sub ShowNormalProbabilityPlot(ByVal settingIndex As Integer, ByVal editIndex As Integer, ByRef fit As CurveFit.CFitType)
         Dim row As Integer
         Dim savedYVar As Integer
         Dim resid As Double
@@ -342,7 +342,7 @@ Partial Friend NotInheritable Class FitReportWriter2
 
     End Sub
 
-    Private Sub SetPlotTitles(ByRef fit As FitModels.CFitType)
+    Private Sub SetPlotTitles(ByRef fit As CurveFit.CFitType)
 
         '  Set the printing heading.
         ReportPrinter.ResetOutputForm(_document)
@@ -360,7 +360,7 @@ Partial Friend NotInheritable Class FitReportWriter2
 
     End Sub
 
-    Private Sub PrepareTransformedData(ByRef source As FitModels.CFitType, ByRef target As FitModels.CFitType, ByRef status As Integer)
+    Private Sub PrepareTransformedData(ByRef source As CurveFit.CFitType, ByRef target As CurveFit.CFitType, ByRef status As Integer)
         '  Initialize the warning flag
 
         status = 0
@@ -485,7 +485,7 @@ Partial Friend NotInheritable Class FitReportWriter2
     End Sub
 
 
-    Private Sub ComputeResidual(ByRef fit As FitModels.CFitType)
+    Private Sub ComputeResidual(ByRef fit As CurveFit.CFitType)
         '  Routine to calculate predicted values one observation at a time.
 
         Dim missingFlag As Integer
@@ -552,7 +552,7 @@ Partial Friend NotInheritable Class FitReportWriter2
     End Sub
 
 
-    Private Sub ComputePredictedValue(ByRef fit As FitModels.CFitType)
+    Private Sub ComputePredictedValue(ByRef fit As CurveFit.CFitType)
         Dim term As Integer
         Dim missingFlag As Integer
         Dim denominator As Double
@@ -603,7 +603,7 @@ Partial Friend NotInheritable Class FitReportWriter2
         End If
     End Sub
 
-    Private Sub StoreResults(ByRef fit As FitModels.CFitType)
+    Private Sub StoreResults(ByRef fit As CurveFit.CFitType)
         '  Store UCL and LCL, ResidSng and YYHat if requested.
         '  Only want to calculate and store these values if requested.
         '  Thus, set StoreCheck to True if we need them.
