@@ -473,6 +473,22 @@ Partial Module AxisBuilder
             WallWidth = CInt(ColorConversion.ToDouble2(StringDataArray(x)))
 
         End Sub
+
+        ''' <summary>
+        ''' Returns a boxed copy that callers cast back to WallSettings. Structure fields go through their own
+        ''' Clone and arrays are copied, so the copy shares nothing with the original.
+        ''' </summary>
+        Friend Function Clone() As Object Implements ICloneable.Clone
+            Dim Copy As New WallSettings
+            With Copy
+                .NumLayers = NumLayers
+                .ShowWall = ShowWall
+                .WallStyleSet = DirectCast(WallStyleSet.Clone(), ChartStructures.LineGroupsStructure)
+                .WallFill = DirectCast(WallFill.Clone(), ChartStructures.FillFormatStructure)
+                .WallWidth = WallWidth
+            End With
+            Return Copy
+        End Function
     End Structure
 
     Partial Structure ProjectionSettings

@@ -25,6 +25,28 @@ Partial Module AxisBuilder
         End Function
 
 
+
+        ''' <summary>
+        ''' Returns a boxed copy that callers cast back to ProjectionSettings. Structure fields go through their own
+        ''' Clone and arrays are copied, so the copy shares nothing with the original.
+        ''' </summary>
+        Friend Function Clone() As Object Implements ICloneable.Clone
+            Dim Copy As New ProjectionSettings
+            With Copy
+                .Id = Id
+                .Mean = Mean
+                .Median = Median
+                .Minimum = Minimum
+                .Maximum = Maximum
+                .StdDeviation = StdDeviation
+                .IsIncluded = IsIncluded
+                .DisplayStyle = DisplayStyle
+                .Skewness = Skewness
+                .Kurtosis = Kurtosis
+                .Total = Total
+            End With
+            Return Copy
+        End Function
     End Structure
 End Module
 End Namespace

@@ -50,6 +50,22 @@ Partial Module BoxPlotModule
 
         End Sub
 
+
+        ''' <summary>
+        ''' Returns a boxed copy that callers cast back to PTileStructure. Structure fields go through their own
+        ''' Clone and arrays are copied, so the copy shares nothing with the original.
+        ''' </summary>
+        Friend Function Clone() As Object Implements ICloneable.Clone
+            Dim Copy As New PTileStructure
+            With Copy
+                .Version = Version
+                .NumSegments = NumSegments
+                .OutLine = DirectCast(OutLine.Clone(), ChartStructures.LineType)
+                .PercentWidth = PercentWidth
+                If Segments IsNot Nothing Then .Segments = DirectCast(Segments.Clone(), PTileSegmentStructure())
+            End With
+            Return Copy
+        End Function
     End Structure
 End Module
 End Namespace

@@ -383,6 +383,21 @@ Partial Module ChartStructures
                 AddToEnd = ColorConversion.ToDouble2(Fields(FieldIndex))
             End If
         End Sub
+
+        ''' <summary>
+        ''' Returns a boxed copy that callers cast back to LineAddEndsType. Structure fields go through their own
+        ''' Clone and arrays are copied, so the copy shares nothing with the original.
+        ''' </summary>
+        Friend Function Clone() As Object Implements ICloneable.Clone
+            Dim Copy As New LineAddEndsType
+            With Copy
+                .Version = Version
+                .Active = Active
+                .AddToStart = AddToStart
+                .AddToEnd = AddToEnd
+            End With
+            Return Copy
+        End Function
     End Structure
     <System.Serializable()> Partial Structure LineStructure
         Implements System.ICloneable

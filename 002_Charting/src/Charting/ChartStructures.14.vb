@@ -188,6 +188,24 @@ Partial Module ChartStructures
 
 			Return s
 		End Function
+
+	    ''' <summary>
+	    ''' Returns a boxed copy that callers cast back to PenType. Structure fields go through their own
+	    ''' Clone and arrays are copied, so the copy shares nothing with the original.
+	    ''' </summary>
+	    Friend Function Clone() As Object Implements ICloneable.Clone
+	        Dim Copy As New PenType
+	        With Copy
+	            .Version = Version
+	            .Color = Color
+	            .ColorX = ColorX
+	            .Pattern = Pattern
+	            .Pen = Pen
+	            .Width = Width
+	            .PenX = PenX
+	        End With
+	        Return Copy
+	    End Function
 	End Structure
 
 	<Serializable()> _

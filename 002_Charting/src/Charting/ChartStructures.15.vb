@@ -448,6 +448,72 @@ Partial Module ChartStructures
             Axis(2).GridMajor.Active = 0
             Axis(3).GridMajor.Active = 0
         End Sub
+
+        ''' <summary>
+        ''' Returns a boxed copy that callers cast back to PieChartType. Structure fields go through their own
+        ''' Clone and arrays are copied, so the copy shares nothing with the original.
+        ''' </summary>
+        Friend Function Clone() As Object Implements ICloneable.Clone
+            Dim Copy As New PieChartType
+            With Copy
+                .Version = Version
+                If Axis IsNot Nothing Then
+                    ReDim .Axis(Axis.GetUpperBound(0))
+                    For I As Integer = 0 To Axis.GetUpperBound(0)
+                        .Axis(I) = DirectCast(Axis(I).Clone(), AxisParmsType)
+                    Next
+                End If
+                .Ex = DirectCast(Ex.Clone(), DataLimitsType)
+                If GridLine1 IsNot Nothing Then
+                    ReDim .GridLine1(GridLine1.GetUpperBound(0))
+                    For I As Integer = 0 To GridLine1.GetUpperBound(0)
+                        .GridLine1(I) = DirectCast(GridLine1(I).Clone(), Line1Type)
+                    Next
+                End If
+                If GridLine2 IsNot Nothing Then
+                    ReDim .GridLine2(GridLine2.GetUpperBound(0))
+                    For I As Integer = 0 To GridLine2.GetUpperBound(0)
+                        .GridLine2(I) = DirectCast(GridLine2(I).Clone(), Line1Type)
+                    Next
+                End If
+                If Line IsNot Nothing Then
+                    ReDim .Line(Line.GetUpperBound(0))
+                    For I As Integer = 0 To Line.GetUpperBound(0)
+                        .Line(I) = DirectCast(Line(I).Clone(), ActiveLineStructure)
+                    Next
+                End If
+                .Labs = DirectCast(Labs.Clone(), TitlesStructure)
+                .Legend = DirectCast(Legend.Clone(), LegendType)
+                .LegendLabelsOut = DirectCast(LegendLabelsOut.Clone(), LegendPieLabelType)
+                .LegendLabelsValues = DirectCast(LegendLabelsValues.Clone(), LegendPieLabelType)
+                .LegendLabelsPercents = DirectCast(LegendLabelsPercents.Clone(), LegendPieLabelType)
+                .ConnectingLines = DirectCast(ConnectingLines.Clone(), ConnectingLinesType)
+                .Meta = DirectCast(Meta.Clone(), MetaType)
+                .NumLines = NumLines
+                .NumOrder = NumOrder
+                .NumSyms = NumSyms
+                If Order IsNot Nothing Then .Order = DirectCast(Order.Clone(), Integer())
+                .PD = DirectCast(PD.Clone(), PiePlotDataType)
+                If ExtraLines IsNot Nothing Then .ExtraLines = DirectCast(ExtraLines.Clone(), ExtraLineStructure())
+                If ExtraLineAddEnds IsNot Nothing Then
+                    ReDim .ExtraLineAddEnds(ExtraLineAddEnds.GetUpperBound(0))
+                    For I As Integer = 0 To ExtraLineAddEnds.GetUpperBound(0)
+                        .ExtraLineAddEnds(I) = DirectCast(ExtraLineAddEnds(I).Clone(), LineAddEndsType)
+                    Next
+                End If
+                If SliceText IsNot Nothing Then .SliceText = DirectCast(SliceText.Clone(), String())
+                .ExtraSymbols = DirectCast(ExtraSymbols.Clone(), SymbolGroupsStructure)
+                .SliceBorder = DirectCast(SliceBorder.Clone(), LineType)
+                .SliceFill = DirectCast(SliceFill.Clone(), FillGroupsStructure)
+                .SliceOffset = DirectCast(SliceOffset.Clone(), ValueGroupsStructure)
+                .SliceSize = DirectCast(SliceSize.Clone(), ValueGroupsStructure)
+                .NumItems = NumItems
+                .NumSymRefs = NumSymRefs
+                .Xfactor = Xfactor
+                .Yfactor = Yfactor
+            End With
+            Return Copy
+        End Function
     End Structure
 
 End Module

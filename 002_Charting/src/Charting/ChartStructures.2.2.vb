@@ -92,6 +92,22 @@ Partial Module ChartStructures
    Partial Public Structure DataLimitsMosaicType
       Implements ICloneable
 
+
+       ''' <summary>
+       ''' Returns a boxed copy that callers cast back to DataLimitsMosaicType. Structure fields go through their own
+       ''' Clone and arrays are copied, so the copy shares nothing with the original.
+       ''' </summary>
+       Friend Function Clone() As Object Implements ICloneable.Clone
+           Dim Copy As New DataLimitsMosaicType
+           With Copy
+               .Version = Version
+               .NumFactor1 = NumFactor1
+               .NumFactor2 = NumFactor2
+               .NumFactor3 = NumFactor3
+               .NumFactor4 = NumFactor4
+           End With
+           Return Copy
+       End Function
    End Structure
 
 

@@ -118,6 +118,22 @@ Partial Module ChartStructures
 
         End Sub
 
+
+        ''' <summary>
+        ''' Returns a boxed copy that callers cast back to BarWidthType. Structure fields go through their own
+        ''' Clone and arrays are copied, so the copy shares nothing with the original.
+        ''' </summary>
+        Friend Function Clone() As Object Implements ICloneable.Clone
+            Dim Copy As New BarWidthType
+            With Copy
+                .Version = Version
+                .[Type] = [Type]
+                .Amount = Amount
+                .Amounthold = Amounthold
+                .PercentEmpty = PercentEmpty
+            End With
+            Return Copy
+        End Function
     End Structure
 
     ''' <summary>

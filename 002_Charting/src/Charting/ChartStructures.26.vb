@@ -268,6 +268,25 @@ Partial Module ChartStructures
 			result += delimiter + Transparency.ToString
 			Return result
 		End Function
+
+	    ''' <summary>
+	    ''' Returns a boxed copy that callers cast back to TickmarkStructure. Structure fields go through their own
+	    ''' Clone and arrays are copied, so the copy shares nothing with the original.
+	    ''' </summary>
+	    Friend Function Clone() As Object Implements ICloneable.Clone
+	        Dim Copy As New TickmarkStructure
+	        With Copy
+	            .Version = Version
+	            .Active = Active
+	            .FillSource = FillSource
+	            .TickFill = DirectCast(TickFill.Clone(), FillStructure)
+	            .Width = Width
+	            .Length = Length
+	            .Position = Position
+	            .Transparency = Transparency
+	        End With
+	        Return Copy
+	    End Function
 	End Structure
 
 	<System.Serializable()> _

@@ -72,6 +72,20 @@ Partial Module ChartStructures
 
         End Sub
 
+
+        ''' <summary>
+        ''' Returns a boxed copy that callers cast back to ValueStructure. Structure fields go through their own
+        ''' Clone and arrays are copied, so the copy shares nothing with the original.
+        ''' </summary>
+        Friend Function Clone() As Object Implements ICloneable.Clone
+            Dim Copy As New ValueStructure
+            With Copy
+                .ValueType = ValueType
+                .Value = Value
+                .Version = Version
+            End With
+            Return Copy
+        End Function
     End Structure
 
     <Serializable()> _

@@ -276,6 +276,22 @@ Partial Module ChartStructures
 
 #End Region
 
+
+       ''' <summary>
+       ''' Returns a boxed copy that callers cast back to BrushType. Structure fields go through their own
+       ''' Clone and arrays are copied, so the copy shares nothing with the original.
+       ''' </summary>
+       Friend Function Clone() As Object Implements ICloneable.Clone
+           Dim Copy As New BrushType
+           With Copy
+               .Version = Version
+               .Brush = Brush
+               .Color = Color
+               .ColorX = ColorX
+               .Pattern = Pattern
+           End With
+           Return Copy
+       End Function
    End Structure
 
    <Serializable()> _

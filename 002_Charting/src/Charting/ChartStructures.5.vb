@@ -40,6 +40,20 @@ Partial Module ChartStructures
 
         End Sub
 
+
+        ''' <summary>
+        ''' Returns a boxed copy that callers cast back to DataTickmarkStructure. Structure fields go through their own
+        ''' Clone and arrays are copied, so the copy shares nothing with the original.
+        ''' </summary>
+        Friend Function Clone() As Object Implements ICloneable.Clone
+            Dim Copy As New DataTickmarkStructure
+            With Copy
+                .Version = Version
+                .Active = Active
+                .Tick = DirectCast(Tick.Clone(), Charting.ChartStructures.TickmarkStructure)
+            End With
+            Return Copy
+        End Function
     End Structure
 
     <Serializable()> _
@@ -82,6 +96,22 @@ Partial Module ChartStructures
 
         End Sub
 
+
+        ''' <summary>
+        ''' Returns a boxed copy that callers cast back to FillFormatStructure. Structure fields go through their own
+        ''' Clone and arrays are copied, so the copy shares nothing with the original.
+        ''' </summary>
+        Friend Function Clone() As Object Implements ICloneable.Clone
+            Dim Copy As New FillFormatStructure
+            With Copy
+                .FillType = FillType
+                .Fill = DirectCast(Fill.Clone(), ChartStructures.FillStructure)
+                .Transparency = Transparency
+                .TransparencyType = TransparencyType
+                .Version = Version
+            End With
+            Return Copy
+        End Function
     End Structure
 
     ''' <summary>
@@ -460,6 +490,25 @@ Partial Module ChartStructures
 
         End Sub
 
+
+        ''' <summary>
+        ''' Returns a boxed copy that callers cast back to FillStyleList. Structure fields go through their own
+        ''' Clone and arrays are copied, so the copy shares nothing with the original.
+        ''' </summary>
+        Friend Function Clone() As Object Implements ICloneable.Clone
+            Dim Copy As New FillStyleList
+            With Copy
+                .Version3 = Version3
+                .ItemCount = ItemCount
+                If Fills IsNot Nothing Then
+                    ReDim .Fills(Fills.GetUpperBound(0))
+                    For I As Integer = 0 To Fills.GetUpperBound(0)
+                        .Fills(I) = DirectCast(Fills(I).Clone(), ChartStructures.FillStructure)
+                    Next
+                End If
+            End With
+            Return Copy
+        End Function
     End Structure
 
     Partial Public Structure SymbolList

@@ -64,6 +64,25 @@ Partial Module ChartStructures
             Next i
             Cursor.Current = oldCursor
         End Sub
+
+        ''' <summary>
+        ''' Returns a boxed copy that callers cast back to SymbolList. Structure fields go through their own
+        ''' Clone and arrays are copied, so the copy shares nothing with the original.
+        ''' </summary>
+        Friend Function Clone() As Object Implements ICloneable.Clone
+            Dim Copy As New SymbolList
+            With Copy
+                .Version2 = Version2
+                .Count2 = Count2
+                If Symbols2 IsNot Nothing Then
+                    ReDim .Symbols2(Symbols2.GetUpperBound(0))
+                    For I As Integer = 0 To Symbols2.GetUpperBound(0)
+                        .Symbols2(I) = DirectCast(Symbols2(I).Clone(), ChartStructures.SymbolStructure)
+                    Next
+                End If
+            End With
+            Return Copy
+        End Function
     End Structure
     Partial Public Structure LineStructure2
         Implements ICloneable
@@ -159,11 +178,43 @@ Partial Module ChartStructures
             Next i
             Cursor.Current = oldCursor
         End Sub
+
+        ''' <summary>
+        ''' Returns a boxed copy that callers cast back to LineStructure2. Structure fields go through their own
+        ''' Clone and arrays are copied, so the copy shares nothing with the original.
+        ''' </summary>
+        Friend Function Clone() As Object Implements ICloneable.Clone
+            Dim Copy As New LineStructure2
+            With Copy
+                .Version4 = Version4
+                .Count3 = Count3
+                If Lines IsNot Nothing Then
+                    ReDim .Lines(Lines.GetUpperBound(0))
+                    For I As Integer = 0 To Lines.GetUpperBound(0)
+                        .Lines(I) = DirectCast(Lines(I).Clone(), LineStructure)
+                    Next
+                End If
+            End With
+            Return Copy
+        End Function
     End Structure
     Partial Public Structure ColorStructure
         Implements ICloneable
         Public ColorCount As Integer
         Public Colors() As Color
+
+        ''' <summary>
+        ''' Returns a boxed copy that callers cast back to ColorStructure. Structure fields go through their own
+        ''' Clone and arrays are copied, so the copy shares nothing with the original.
+        ''' </summary>
+        Friend Function Clone() As Object Implements ICloneable.Clone
+            Dim Copy As New ColorStructure
+            With Copy
+                .ColorCount = ColorCount
+                If Colors IsNot Nothing Then .Colors = DirectCast(Colors.Clone(), Color())
+            End With
+            Return Copy
+        End Function
     End Structure
 End Module
 End Namespace

@@ -368,6 +368,28 @@ Partial Module ContourRenderer
 
         End Function
 
+
+        ''' <summary>
+        ''' Returns a boxed copy that callers cast back to ContourDataLimitsType. Structure fields go through their own
+        ''' Clone and arrays are copied, so the copy shares nothing with the original.
+        ''' </summary>
+        Friend Function Clone() As Object Implements ICloneable.Clone
+            Dim Copy As New ContourDataLimitsType
+            With Copy
+                .Version = Version
+                .NumPoints = NumPoints
+                .ZMin = ZMin
+                .ZMax = ZMax
+                .YMin = YMin
+                .YMax = YMax
+                .XMin = XMin
+                .XMax = XMax
+                .ZIntsOnly = ZIntsOnly
+                .YIntsOnly = YIntsOnly
+                .XIntsOnly = XIntsOnly
+            End With
+            Return Copy
+        End Function
     End Structure
    
     ''' <summary>
