@@ -1,4 +1,12 @@
 Module CatalogBuilder
+    ''' <summary>The procedure catalogue that Build fills at startup.</summary>
+    Public Catalog As ReportModule.ItemCollection
+
+    ''' <summary>Fills Catalog. PopulateCatalog resizes its groups first, so a second call starts afresh.</summary>
+    Public Sub Build()
+        PopulateCatalog(Catalog, False)
+    End Sub
+
     Function JoinIntegers(values() As Integer) As String
         Dim count As Integer
         Dim result As String = ""

@@ -737,15 +737,15 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
         public override Vector<T> SolveInto(TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
         {
-            LinearOperator<T>.ThrowIfNull(rightHandSide, "rightHandSide");
+            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
             if (ColumnCount != rightHandSide.Length)
                 throw new DimensionMismatchException(DimensionType.Length, "rightHandSide", DimensionType.Column);
             // A solve needs the triangle to be square on the stored side. An upper matrix with
             // more columns than rows, or a lower matrix with more rows than columns, is rejected.
             if (RowCount < ColumnCount && IsUpperTriangular)
-                throw new DimensionMismatchException(ResourceStrings.GetString("matrixNotSquareInstance"));
+                throw new DimensionMismatchException(StringResources.GetString("matrixNotSquareInstance"));
             if (ColumnCount < RowCount && IsLowerTriangular)
-                throw new DimensionMismatchException(ResourceStrings.GetString("matrixNotSquareInstance"));
+                throw new DimensionMismatchException(StringResources.GetString("matrixNotSquareInstance"));
             // The singularity check runs before any copying, so a singular matrix throws without
             // touching result.
             if (IsSingular()) throw new MatrixSingularException();
@@ -770,13 +770,13 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
         public override Matrix<T> SolveInto(TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
         {
-            LinearOperator<T>.ThrowIfNull(rightHandSide, "rightHandSide");
+            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
             if (ColumnCount != rightHandSide.RowCount)
                 throw new DimensionMismatchException(DimensionType.Length, "rightHandSide", DimensionType.Column);
             if (RowCount < ColumnCount && IsUpperTriangular)
-                throw new DimensionMismatchException(ResourceStrings.GetString("matrixNotSquareInstance"));
+                throw new DimensionMismatchException(StringResources.GetString("matrixNotSquareInstance"));
             if (ColumnCount < RowCount && IsLowerTriangular)
-                throw new DimensionMismatchException(ResourceStrings.GetString("matrixNotSquareInstance"));
+                throw new DimensionMismatchException(StringResources.GetString("matrixNotSquareInstance"));
             if (IsSingular()) throw new MatrixSingularException();
 
             result = rightHandSide.CopyToOrClone(result, CloningMethod.AllElementsWritable);

@@ -4,7 +4,6 @@ using Extreme.Mathematics;
 using Extreme.Mathematics.LinearAlgebra;
 using Extreme.Mathematics.Collections;
 using Extreme.Mathematics.Implementation;
-using Extreme.Threading;
 using Extreme.Collections;
 #pragma warning disable 1591
 
@@ -65,7 +64,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
             // method returns with x unchanged.
             if (info != 0)
             {
-                KC("ZTRMV ", info);
+                XERBLA("ZTRMV ", info);
                 return;
             }
 
@@ -429,7 +428,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
             // left unchanged on any reported error.
             if (info != 0)
             {
-                KC("ZTRSM ", info);
+                XERBLA("ZTRSM ", info);
                 return;
             }
 
