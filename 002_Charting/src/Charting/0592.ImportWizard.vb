@@ -253,14 +253,14 @@ Partial Friend NotInheritable Class ImportForm
                             hs = hs & "See the imported spreadsheet for more information. "
                             hs = hs & "File and Configuration names are stored in Lines 1 and 1 (due to an error) "
                             hs = hs & "and the original data begins on row 1."
-                            MessageBox.Show(Global.AppContext.ActiveForm.ActiveForm(), hs, "Incorrect Configuration", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                            MessageBox.Show(Charting.AppContext.ActiveForm.ActiveForm(), hs, "Incorrect Configuration", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Else
                             hs = holdstring
                             hs = hs & vbCrLf & s
                             hs = hs & vbCrLf & "Note: "
                             hs = hs & "File and Configuration names are stored in Lines 1 and 1 (due to error) "
                             hs = hs & "and the original data begins on row 1."
-                            MessageBox.Show(Global.AppContext.ActiveForm.ActiveForm(), hs, "Spreadsheet has been created.", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                            MessageBox.Show(Charting.AppContext.ActiveForm.ActiveForm(), hs, "Spreadsheet has been created.", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         End If
                     Else
                         hs = holdstring
@@ -269,11 +269,11 @@ Partial Friend NotInheritable Class ImportForm
                             hs = hs & "The " & Chr(34) & _delimiterText & Chr(34) & " variables have missing values coded with 'C'. "
                         End If
                         hs = hs & vbCrLf & s
-                        MessageBox.Show(Global.AppContext.ActiveForm.ActiveForm(), hs, "Spreadsheet has been created.", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        MessageBox.Show(Charting.AppContext.ActiveForm.ActiveForm(), hs, "Spreadsheet has been created.", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End If
                 Else
                     hs = "The input configuration was saved in " & Chr(34) & FormatHelpers.FormatName(ImportInfo.Name(3), False) & Chr(34) & " and the spreadsheet has been linked to it."
-                    MessageBox.Show(Global.AppContext.ActiveForm.ActiveForm(), hs, "Configuration has been created.", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    MessageBox.Show(Charting.AppContext.ActiveForm.ActiveForm(), hs, "Configuration has been created.", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If
                 Close()
         End Select

@@ -16,7 +16,7 @@ Partial Friend Module ExportHelpers
         Dim DateCellType As ImportSettings.ImportState
         Dim CheckType As ImportSettings.CheckCellType
         Dim FlexFormat As BRAVATRO.GridForm
-        FlexFormat = Global.AppContext.ActiveForm.ActiveForm()
+        FlexFormat = Charting.AppContext.ActiveForm.ActiveForm()
 
         ' The format is read before the Select so the combo and check cell types are built from
         ' the column's own stored format.
@@ -57,10 +57,10 @@ Partial Friend Module ExportHelpers
             foundRow = 0
         Else
             For row As Integer = lastRow To 1 Step -1
-                If GetCellValue(Global.AppContext.ActiveForm.ActiveForm().GrdFrmSpread(), row, col) IsNot Nothing Then
+                If GetCellValue(Charting.AppContext.ActiveForm.ActiveForm().GrdFrmSpread(), row, col) IsNot Nothing Then
                     ' GetTypeCode yields 0 (Empty) only for Nothing, so in effect any non-Nothing
                     ' value, DBNull included, counts as filled.
-                    cellType = CInt(System.Type.GetTypeCode(GetCellValue(Global.AppContext.ActiveForm.ActiveForm().GrdFrmSpread(), row, col).GetType()))
+                    cellType = CInt(System.Type.GetTypeCode(GetCellValue(Charting.AppContext.ActiveForm.ActiveForm().GrdFrmSpread(), row, col).GetType()))
                 Else
                     cellType = 0
                 End If
@@ -163,7 +163,7 @@ Partial Friend Module ExportHelpers
             colWid = 0
 
             r = LastDataRow(fpSheet, col)
-            g = Global.AppContext.ActiveForm.ActiveForm().CreateGraphics
+            g = Charting.AppContext.ActiveForm.ActiveForm().CreateGraphics
             f = fpSheet.Columns(col - 1).Font
             If f Is Nothing Then
                 f = fpSheet.DefaultStyle.Font
@@ -187,12 +187,12 @@ Partial Friend Module ExportHelpers
                         msgw = g.MeasureString(fpSheet.ColumnHeader.Cells(j - 1, col - 1).Text, fpSheet.ColumnHeader.Rows(j - 1).Font).Width
                         ' Header cells drawn with one of the button renderers reserve room for the
                         ' button picture plus 5.
-                        If fpSheet.ColumnHeader.Cells(j - 1, col - 1).Renderer Is Global.AppContext.ActiveForm.ActiveForm().ECHR_Filter Then
-                            msgw = msgw + (CType(Global.AppContext.ActiveForm.ActiveForm().ECHR_Filter, FarPoint.Win.FpButton).Picture.Width + 5)
-                        ElseIf fpSheet.ColumnHeader.Cells(j - 1, col - 1).Renderer Is Global.AppContext.ActiveForm.ActiveForm().ECHR_Trans Then
-                            msgw = msgw + (CType(Global.AppContext.ActiveForm.ActiveForm().ECHR_Trans, FarPoint.Win.FpButton).Picture.Width + 5)
-                        ElseIf fpSheet.ColumnHeader.Cells(j - 1, col - 1).Renderer Is Global.AppContext.ActiveForm.ActiveForm().ECHR_TransFilter Then
-                            msgw = msgw + (CType(Global.AppContext.ActiveForm.ActiveForm().ECHR_TransFilter, FarPoint.Win.FpButton).Picture.Width + 5)
+                        If fpSheet.ColumnHeader.Cells(j - 1, col - 1).Renderer Is Charting.AppContext.ActiveForm.ActiveForm().ECHR_Filter Then
+                            msgw = msgw + (CType(Charting.AppContext.ActiveForm.ActiveForm().ECHR_Filter, FarPoint.Win.FpButton).Picture.Width + 5)
+                        ElseIf fpSheet.ColumnHeader.Cells(j - 1, col - 1).Renderer Is Charting.AppContext.ActiveForm.ActiveForm().ECHR_Trans Then
+                            msgw = msgw + (CType(Charting.AppContext.ActiveForm.ActiveForm().ECHR_Trans, FarPoint.Win.FpButton).Picture.Width + 5)
+                        ElseIf fpSheet.ColumnHeader.Cells(j - 1, col - 1).Renderer Is Charting.AppContext.ActiveForm.ActiveForm().ECHR_TransFilter Then
+                            msgw = msgw + (CType(Charting.AppContext.ActiveForm.ActiveForm().ECHR_TransFilter, FarPoint.Win.FpButton).Picture.Width + 5)
                         End If
 
                         If msgw > colWid Then
@@ -204,7 +204,7 @@ Partial Friend Module ExportHelpers
 
             ' The main data grid takes its display format from the variable info. Other sheets
             ' choose between two fixed formats from the column Tag.
-            If fpSheet Is Global.AppContext.ActiveForm.ActiveForm().GrdFrmSpread() Then
+            If fpSheet Is Charting.AppContext.ActiveForm.ActiveForm().GrdFrmSpread() Then
 
                 ReadVarInfoField(ImportSettings.VariableField.All, col, cellVarInfo)
                 CellType = cellVarInfo.Format
@@ -520,14 +520,14 @@ Partial Friend Module ExportHelpers
     ''' row of the output sheet, not a column.
     ''' </summary>
     Public Function GetActiveIndex() As Integer
-        If Global.AppContext.ActiveForm.ActiveForm().ActivePane = ImportSettings.EditTarget.Presentation Then
-            If Global.AppContext.ActiveForm.ActiveForm().ViewMode = ImportSettings.ViewMode2.Primary Then
-                GetActiveIndex = Global.AppContext.ActiveForm.ActiveForm().GetInputSheet().ActiveColumnIndex + 1
+        If Charting.AppContext.ActiveForm.ActiveForm().ActivePane = ImportSettings.EditTarget.Presentation Then
+            If Charting.AppContext.ActiveForm.ActiveForm().ViewMode = ImportSettings.ViewMode2.Primary Then
+                GetActiveIndex = Charting.AppContext.ActiveForm.ActiveForm().GetInputSheet().ActiveColumnIndex + 1
             Else
-                GetActiveIndex = Global.AppContext.ActiveForm.ActiveForm().GetOutputSheet().ActiveRowIndex + 1
+                GetActiveIndex = Charting.AppContext.ActiveForm.ActiveForm().GetOutputSheet().ActiveRowIndex + 1
             End If
         Else
-            GetActiveIndex = Global.AppContext.ActiveForm.ActiveForm().GrdFrmSpread().ActiveColumnIndex + 1
+            GetActiveIndex = Charting.AppContext.ActiveForm.ActiveForm().GrdFrmSpread().ActiveColumnIndex + 1
         End If
 
     End Function
@@ -544,10 +544,10 @@ Partial Friend Module ExportHelpers
 
         maxNonNumbChar = GetLastDataRow()
         c = GetLastDataColumn()
-        If Global.AppContext.ActiveForm.ActiveForm().TransformTable.UnProtectedColCount > 0 Then
+        If Charting.AppContext.ActiveForm.ActiveForm().TransformTable.UnProtectedColCount > 0 Then
             Dim col As Integer
             For col = 1 To c
-                If Not (Global.AppContext.ActiveForm.ActiveForm().GrdFrmSpread().Columns(col - 1).Locked) Then
+                If Not (Charting.AppContext.ActiveForm.ActiveForm().GrdFrmSpread().Columns(col - 1).Locked) Then
                     maxNumbChar = FindLastFilledRow(col, maxNonNumbChar)
                     If maxNumbChar > GetMaxUnlockedColumnExtent Then
                         GetMaxUnlockedColumnExtent = maxNumbChar

@@ -171,7 +171,7 @@ Partial Module ImportSettings
         ''' when the data sheet is already active.
         ''' </summary>
         Friend Sub ApplyRange()
-            If Global.AppContext.ActiveForm.ActiveForm().DataSheet.IsActive Or Global.AppContext.ActiveForm.ActiveForm().CellTable.IsActive Then
+            If Charting.AppContext.ActiveForm.ActiveForm().DataSheet.IsActive Or Charting.AppContext.ActiveForm.ActiveForm().CellTable.IsActive Then
                 ' The last row must be below Integer.MaxValue and the last column at least 1. A
                 ' range failing either test is skipped with no message.
                 If Me.LastRow < Integer.MaxValue And Me.LastColumn > 0 Then
