@@ -206,7 +206,8 @@ Module ReportSettings
     Public BatchMode As Boolean
     Public BrushDelimiter As String = ChrW(&HE000)
     Public CancelledFlag As Boolean
-    Public cConstDEFAULTSPLINTERSECT1 As Double
+    ''' <summary>Marks a reference line left at its default; differs from the unset marker -1.7E+308.</summary>
+    Public Const cConstDEFAULTSPLINTERSECT1 As Double = -1.68E+308
     Public ChDel As String = ChrW(&HE001)
     Public ChDel2 As String = ChrW(&HE002)
     Public CheckListboxVal As Object
@@ -336,7 +337,7 @@ Module ReportSettings
     Public MSV_NumSyms As Integer
     Public NameFormatIndex As Integer
     Public ncLegendByNum As Integer
-    Public Negligible As Double
+    Public Negligible As Double = 0.0000000001
     Public NewLineText As String = vbCrLf
     Public NoDataWarningShown As Boolean
     Public NoMoreOnStart As Integer
@@ -440,11 +441,11 @@ Module ReportSettings
     Public TitlePrefix As String
     Public TitlesDelimiter As String = ChrW(&HE025)
     Public TitlesSeparator As String = ChrW(&HE026)
-    Public Tolerance As Double
+    Public Tolerance As Double = 0.0000000001
     Public Tooltips() As String
     Public ToolTipTexts() As String
     Public TotalWt As Double
-    Public TwoDigitYearCutoff As Double
+    Public TwoDigitYearCutoff As Integer = (Globalization.CultureInfo.CurrentCulture.Calendar.TwoDigitYearMax Mod 100) + 1
     Public UnattendedMode As Boolean
     Public UpperColumnLabels() As String
     Public UpperVarNames() As String
@@ -466,6 +467,30 @@ Module ReportSettings
     Public ViewOption As Integer
     Public VName() As String
     Public WhichSpread As Integer
+
+    Public AppPath As String
+    Public BarDelimiter As String = ChrW(&HE030)
+    Public BarWidthDelimiter As String = ChrW(&HE031)
+    Public BoxPlotDelimiter As String = ChrW(&HE032)
+    Public DataFileExtension As String
+    Public DefaultIncludeAll As Boolean
+    Public DefaultIsClosing As Boolean
+    Public DefaultKeepSelection As Boolean
+    Public DefaultPreviewEnabled As Boolean
+    Public DefaultShowHidden As Boolean
+    Public GroupColorIndex As Integer
+    Public LoadedFunctionCount As Integer
+    Public Message2 As String
+    Public MultiSelectCount As Integer
+    Public SingleSelectCount As Integer
+    Public PageView As Integer
+    Public ProgramName As String
+    Public SessionFolder As String
+    Public StandardRadius As Double
+    Public UsageCount As Integer
+    Public Variable_Names() As String
+    ''' <summary>Marks a reference line fixed at the axis end; differs from the unset marker -1.7E+308.</summary>
+    Public Const cdEND_FIXED As Double = -1.69E+308
 
     Public LayoutSettings As New LayoutSettingsType
     Public SheetState As New SheetStateType
