@@ -238,7 +238,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
         protected LinearOperator(System.Runtime.Serialization.SerializationInfo info, System.Runtime.Serialization.StreamingContext context)
         {
-            var l = License.V();
+            var l = License.EnsureLicensed();
         }
 
         /// <summary>
@@ -260,7 +260,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         internal void YF()
         {
             if (!(RowCount == ColumnCount)) {
-                throw YU.Z();
+                throw new MatrixNotSquareException();
             }
         }
 
