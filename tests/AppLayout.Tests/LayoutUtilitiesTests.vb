@@ -85,3 +85,18 @@ Public Class TemplateItemTests
         End Try
     End Sub
 End Class
+
+Public Class NumberEntryTests
+    <Fact>
+    Public Sub ListsAndSeriesBecomeValuesWithinTheRange()
+        Dim values() As Double = Nothing, errorMsg As String = ""
+        Dim series As String = "0.1 " & StringTable.Lookup(225136) & " 0.3 " & StringTable.Lookup(225141) & " 0.1"
+        Assert.Equal(4, ParameterParser.VerifyAndConvertToValues(series & " 0.5", 1, 0, values, 1, 2, errorMsg, "", False))
+        Assert.Equal("", errorMsg)
+        Assert.Equal(New Double() {0, 0.1, 0.2, 0.3, 0.5}, values)
+        ParameterParser.VerifyAndConvertToValues("0.2 1.5", 1, 0, values, 1, 2, errorMsg, "", False)
+        Assert.Equal("1.5", errorMsg)
+        ParameterParser.VerifyAndConvertToValues("0.2 x", 1, 0, values, 1, 2, errorMsg, "", False)
+        Assert.Equal("X", errorMsg)
+    End Sub
+End Class
