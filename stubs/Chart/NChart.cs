@@ -30,7 +30,11 @@ namespace Nevron.Chart
         public string Name { get; set; }
         public object Tag { get; set; }
     }
-    public class NContentPanel : NPanel { }
+    public class NContentPanel : NPanel
+    {
+        /// <summary>The measured area of the content (set when the document lays out).</summary>
+        public RectangleF ContentArea { get; internal set; }
+    }
 
     /// <summary>A text on the control.</summary>
     public class NLabel : NContentPanel
@@ -65,6 +69,7 @@ namespace Nevron.Chart
         public float Rotation { get; set; }
         public float Zoom { get; set; } = 100;
         public float Perspective { get; set; }
+        public float PerspectiveAngle { get; set; }
         public float ViewerRotation { get; set; }
         public void SetPredefinedProjection(PredefinedProjection projection) => Predefined = projection;
         public PredefinedProjection Predefined { get; set; }
@@ -92,9 +97,10 @@ namespace Nevron.Chart
         public NProjection Projection { get; set; } = new NProjection();
         public NLegend DisplayOnLegend { get; set; }
         public NChartLabelLayoutSettings LabelLayout { get; set; } = new NChartLabelLayoutSettings();
+        public NFillStyle BackgroundFillStyle { get; set; } = new NColorFillStyle(Color.White);
     }
     public class NCartesianChart : NChart { }
-    public class NChartLabelLayoutSettings { public bool EnableInitialPositioning { get; set; } public bool EnableLabelAdjustment { get; set; } }
+    public class NChartLabelLayoutSettings { public bool EnableInitialPositioning { get; set; } public bool EnableLabelAdjustment { get; set; } public int MaxLayoutItems { get; set; } = 100; }
 
     // ---- axes and scales
     public class NAxisCollection : NList<NAxis>
@@ -108,7 +114,9 @@ namespace Nevron.Chart
     {
         public bool Visible { get; set; } = true;
         public AxisOrientation Orientation { get; set; }
-        public NScaleConfigurator ScaleConfigurator { get; set; } = new NLinearScaleConfigurator();
+        NScaleConfigurator scale;
+        public NAxis() { ScaleConfigurator = new NLinearScaleConfigurator(); }
+        public NScaleConfigurator ScaleConfigurator { get => scale; set { scale = value; if (value != null) value.axis = this; } }
         public NAxisView View { get; set; }
         public AxisClipMode ClipMode { get; set; }
         public NAxisAnchor Anchor { get; set; }
@@ -199,6 +207,10 @@ namespace Nevron.Chart
         public NScaleGridStyle MinorGridStyle { get; set; } = new NScaleGridStyle();
         public NScaleStripStyleCollection StripStyles { get; } = new NScaleStripStyleCollection();
         public bool Invert { get; set; }
+        internal NAxis axis;
+        /// <summary>Start and end of the value range of the axis this scale is on.</summary>
+        public double Minimum => (axis?.View as NRangeAxisView)?.Range?.Begin ?? 0;
+        public double Maximum => (axis?.View as NRangeAxisView)?.Range?.End ?? 0;
     }
     public class NStandardScaleConfigurator : NScaleConfigurator
     {

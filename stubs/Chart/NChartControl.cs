@@ -21,12 +21,46 @@ namespace Nevron.Chart.WinForm
     }
     public class NPanelCollection : NList<NPanel> { }
 
+    public interface INMouseService { Cursor DefaultCursor { get; set; } }
+
+    /// <summary>Fill and frame behind the whole control.</summary>
+    public class NBackgroundStyle
+    {
+        public NFillStyle FillStyle { get; set; } = new NColorFillStyle(Color.White);
+        public NFrameStyle FrameStyle { get; set; } = new NStandardFrameStyle();
+    }
+
+    /// <summary>Lays out the control's panels: after RecalcLayout each label and legend knows its ContentArea.</summary>
+    public class NDocument
+    {
+        readonly NChartControl owner;
+        internal NDocument(NChartControl owner) { this.owner = owner; }
+        public NPanel RootPanel { get; } = new NPanel();
+        public void Calculate() { }
+        public void RecalcLayout(object context)
+        {
+            using (var bmp = new Bitmap(1, 1)) using (var g = Graphics.FromImage(bmp))
+            {
+                float width = Math.Max(1, owner.Width);
+                foreach (var l in owner.Labels) using (var f = l.TextStyle.FontStyle.ToFont()) { var s = g.MeasureString(l.Text ?? "", f, (int)width); l.ContentArea = new RectangleF(0, 0, s.Width, s.Height); }
+                using (var f = new Font(FontFamily.GenericSansSerif, 8f))
+                    foreach (var lg in owner.Legends)
+                    {
+                        float w = 0, h = 0;
+                        foreach (var it in lg.Data.Items) { var s = g.MeasureString(it.Text ?? "", f); w = Math.Max(w, s.Width + 16); h += s.Height + 2; }
+                        lg.ContentArea = new RectangleF(0, 0, w, h);
+                    }
+            }
+        }
+    }
+
     /// <summary>Services of the view (mouse cursor).</summary>
     public class NChartView
     {
         readonly MouseService mouse;
         internal NChartView(Control owner) { mouse = new MouseService(owner); }
         public object GetServiceOfType(Type type) => type == typeof(INMouseService) ? mouse : null;
+        public object Context { get; } = new object();
         class MouseService : INMouseService
         {
             readonly Control owner;
@@ -60,7 +94,7 @@ namespace Nevron.Chart.WinForm
         {
             SetStyle(ControlStyles.AllPaintingInWmPaint | ControlStyles.OptimizedDoubleBuffer | ControlStyles.UserPaint | ControlStyles.ResizeRedraw, true);
             Charts.Add(new NCartesianChart()); Legends.Add(new NLegend { DockMode = PanelDockMode.Right });
-            View = new NChartView(this); ImageExporter = new NImageExporter(this);
+            View = new NChartView(this); ImageExporter = new NImageExporter(this); Document = new NDocument(this);
         }
         public NChartCollection Charts { get; } = new NChartCollection();
         public NLegendCollection Legends { get; } = new NLegendCollection();
@@ -70,7 +104,8 @@ namespace Nevron.Chart.WinForm
         public NChartView View { get; }
         public NChartSettings Settings { get; } = new NChartSettings();
         public NImageExporter ImageExporter { get; }
-        public NFillStyle BackgroundStyle { get; set; } = new NColorFillStyle(Color.White);
+        public NBackgroundStyle BackgroundStyle { get; set; } = new NBackgroundStyle();
+        public NDocument Document { get; }
         public bool InteractivityEnabled { get; set; } = true;
         public bool AutoRefresh { get; set; }
         /// <summary>Takes out all charts, legends, labels and panels.</summary>
@@ -85,7 +120,7 @@ namespace Nevron.Chart.WinForm
         internal void Render(Graphics g, Rectangle area)
         {
             g.SmoothingMode = SmoothingMode.AntiAlias;
-            using (var b = new SolidBrush(BackgroundStyle?.GetPrimaryColor() is Color c && !c.IsEmpty ? c : Color.White)) g.FillRectangle(b, area);
+            using (var b = new SolidBrush(BackgroundStyle?.FillStyle?.GetPrimaryColor() is Color c && !c.IsEmpty ? c : Color.White)) g.FillRectangle(b, area);
             var rest = area;
             foreach (var l in Labels.Where(x => x.Visible && !string.IsNullOrEmpty(x.Text)))
                 using (var f = l.TextStyle.FontStyle.ToFont())

@@ -116,7 +116,7 @@ namespace Nevron.Chart
         public LineSegmentShape LineSegmentShape { get; set; }
         public NLength DepthPercent { get; set; } = new NLength(50);
         public NStrokeStyle LineStyle { get; set; } = new NStrokeStyle();
-        public bool UseZValues2 { get; set; }
+        public NLength LineSize { get; set; } = new NLength(1);
     }
     public class NBarSeries : NXYZScatterSeries
     {
@@ -148,6 +148,7 @@ namespace Nevron.Chart
         public NStrokeStyle FrameStrokeStyle { get; set; } = new NStrokeStyle();
         public bool SyncPaletteWithAxisScale { get; set; }
         public bool DrawFlat { get; set; }
+        public ShadingMode ShadingMode { get; set; }
     }
     /// <summary>Grid of x, y, z values of a mesh surface.</summary>
     public class NMeshSurfaceData
@@ -179,10 +180,9 @@ namespace Nevron.Chart
         public LegendMarkShape MarkShape { get; set; } = LegendMarkShape.Rectangle;
         public NFillStyle MarkFillStyle { get; set; } = new NColorFillStyle(Color.Black);
         public NStrokeStyle MarkBorderStyle { get; set; } = new NStrokeStyle();
-        public NLineStyleLike MarkLineStyle { get; set; } = new NLineStyleLike();
+        public NStrokeStyle MarkLineStyle { get; set; } = new NStrokeStyle();
         public NTextStyle TextStyle { get; set; } = new NTextStyle();
     }
-    public class NLineStyleLike { public NStrokeStyle StrokeStyle { get; set; } = new NStrokeStyle(); public bool Visible { get; set; } }
     public class NLegendData
     {
         public LegendExpandMode ExpandMode { get; set; }
@@ -191,6 +191,9 @@ namespace Nevron.Chart
         public NSizeL MarkSize { get; set; } = new NSizeL(8, 8);
         public NList<NLegendItemCellData> Items { get; } = new NList<NLegendItemCellData>();
         public LegendMarkShape MarkShape { get; set; } = LegendMarkShape.Rectangle;
+        public NMarginsL CellMargins { get; set; } = new NMarginsL();
+        public NLength MarkYOffset { get; set; } = new NLength(0);
+        public NLength TextOffset { get; set; } = new NLength(2);
     }
     public class NLegendHeaderFooter
     {
@@ -227,5 +230,4 @@ namespace Nevron.Chart.Windows
         public new int Add(NTool tool) { base.Add(tool); return Count - 1; }
     }
     public class NController { public NToolCollection Tools { get; } = new NToolCollection(); public object Selection { get; set; } }
-    public interface INMouseService { System.Windows.Forms.Cursor DefaultCursor { get; set; } }
 }

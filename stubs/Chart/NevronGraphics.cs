@@ -109,11 +109,29 @@ namespace Nevron.GraphicsCore
         public NStrokeStyle BorderStyle { get; set; } = new NStrokeStyle();
         public NStringFormatStyle StringFormatStyle { get; set; } = new NStringFormatStyle();
         public float Orientation { get; set; }
+        public NBackplaneStyle BackplaneStyle { get; set; } = new NBackplaneStyle();
     }
     public class NStringFormatStyle
     {
         public Nevron.HorzAlign HorzAlign { get; set; } = Nevron.HorzAlign.Center;
         public Nevron.VertAlign VertAlign { get; set; } = Nevron.VertAlign.Center;
+    }
+    public class NFrameStyle { public bool Visible { get; set; } = true; }
+    public class NStandardFrameStyle : NFrameStyle
+    {
+        public Color Color { get; set; } = Color.Black;
+        public NLength Width { get; set; } = new NLength(1);
+        public NLength InnerBorderWidth { get; set; } = new NLength(0);
+        public NLength OuterBorderWidth { get; set; } = new NLength(0);
+        public NStrokeStyle BorderStyle { get; set; } = new NStrokeStyle();
+    }
+    /// <summary>Area behind a text.</summary>
+    public class NBackplaneStyle
+    {
+        public bool Visible { get; set; }
+        public NFillStyle FillStyle { get; set; } = new NColorFillStyle(Color.White);
+        public NStandardFrameStyle StandardFrameStyle { get; set; } = new NStandardFrameStyle();
+        public int Shape { get; set; }
     }
     public class NShadowStyle { public Color Color { get; set; } = Color.Gray; public NPointL Offset { get; set; } = new NPointL(); public int Type { get; set; } }
 }
