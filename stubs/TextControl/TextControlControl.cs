@@ -38,7 +38,6 @@ namespace TXTextControl
         public bool AllowUndo { get; set; } = true;
         public bool EditMode { get; set; } = true;
         public int ZoomFactor { get => (int)Math.Round(box.ZoomFactor * 100); set { if (value > 0) box.ZoomFactor = value / 100f; } }
-        public TabType[] TabTypes { get; set; } = new TabType[0];
 
         /// <summary>The caret position; the page of a position follows from lines per page.</summary>
         public InputPosition InputPosition
@@ -89,6 +88,8 @@ namespace TXTextControl
             Tables.Shift(position + length, delta, table);
             box.Select(caret > position ? Math.Max(position, caret + delta) : caret, 0);
         }
+        /// <summary>Length of the table's text as it stands in the box (before a re-render).</summary>
+        internal int TextLengthOf(Table t) { int end = t.start; foreach (var row in t.cells) { end = box.Text.IndexOf('\n', end); if (end < 0) return box.TextLength - t.start; end++; } return end - t.start; }
         internal void InsertPicture(System.Drawing.Image picture, int textPosition)
         {
             if (textPosition >= 0) box.Select(textPosition, 0);

@@ -8,16 +8,27 @@ using System.Text;
 
 namespace TXTextControl
 {
+    /// <summary>Format of a cell; the format of a row or column passes each setting on to its cells.</summary>
     public class TableCellFormat
     {
-        public VerticalAlignment VerticalAlignment { get; set; }
-        public int LeftBorderWidth { get; set; }
-        public int RightBorderWidth { get; set; }
-        public int TopBorderWidth { get; set; }
-        public int BottomBorderWidth { get; set; }
-        public int LeftTextDistance { get; set; }
-        public int RightTextDistance { get; set; }
-        public System.Drawing.Color BackColor { get; set; } = System.Drawing.Color.White;
+        readonly IList<TableCellFormat> cells;
+        public TableCellFormat() { }
+        internal TableCellFormat(IList<TableCellFormat> cells) { this.cells = cells; }
+        readonly Dictionary<string, object> values = new Dictionary<string, object>();
+        T Get<T>(string name, T def) => cells != null && cells.Count > 0 ? cells[0].Get(name, def) : values.TryGetValue(name, out var v) ? (T)v : def;
+        void Set(string name, object value) { if (cells != null) foreach (var c in cells) c.Set(name, value); else values[name] = value; }
+        public VerticalAlignment VerticalAlignment { get => Get("va", VerticalAlignment.Top); set => Set("va", value); }
+        public int LeftBorderWidth { get => Get("lw", 0); set => Set("lw", value); }
+        public int RightBorderWidth { get => Get("rw", 0); set => Set("rw", value); }
+        public int TopBorderWidth { get => Get("tw", 0); set => Set("tw", value); }
+        public int BottomBorderWidth { get => Get("bw", 0); set => Set("bw", value); }
+        public System.Drawing.Color LeftBorderColor { get => Get("lc", System.Drawing.Color.Black); set => Set("lc", value); }
+        public System.Drawing.Color RightBorderColor { get => Get("rc", System.Drawing.Color.Black); set => Set("rc", value); }
+        public System.Drawing.Color TopBorderColor { get => Get("tc", System.Drawing.Color.Black); set => Set("tc", value); }
+        public System.Drawing.Color BottomBorderColor { get => Get("bc", System.Drawing.Color.Black); set => Set("bc", value); }
+        public int LeftTextDistance { get => Get("ld", 0); set => Set("ld", value); }
+        public int RightTextDistance { get => Get("rd", 0); set => Set("rd", value); }
+        public System.Drawing.Color BackColor { get => Get("back", System.Drawing.Color.White); set => Set("back", value); }
     }
 
     /// <summary>A cell of a table; Start is the 1-based text position of its first character.</summary>
@@ -45,15 +56,14 @@ namespace TXTextControl
     public class TableRow
     {
         readonly Table table;
-        internal TableRow(Table table, int row) { this.table = table; Row = row; CellFormat = new RowCellFormat(table, row); }
+        internal TableRow(Table table, int row) { this.table = table; Row = row; CellFormat = new TableCellFormat(table.format[row - 1]); }
         public int Row { get; }
         public TableCellFormat CellFormat { get; }
-        class RowCellFormat : TableCellFormat
-        {
-            public RowCellFormat(Table t, int row) { this.t = t; this.row = row; }
-            readonly Table t; readonly int row;
-            public new VerticalAlignment VerticalAlignment { get => t.format[row - 1][0].VerticalAlignment; set { foreach (var f in t.format[row - 1]) f.VerticalAlignment = value; } }
-        }
+        public bool IsHeader { get => table.headerRows.Contains(Row); set { if (value) table.headerRows.Add(Row); else table.headerRows.Remove(Row); } }
+        /// <summary>Minimum height in twips.</summary>
+        public int MinimumHeight { get => table.minHeights.TryGetValue(Row, out var h) ? h : 0; set => table.minHeights[Row] = value; }
+        /// <summary>Selects the row's text.</summary>
+        public void Select() { int s = table.CellStart(Row, 1), e = table.CellStart(Row, table.ColumnCount) + table.cells[Row - 1][table.ColumnCount - 1].Length; table.owner.Select(s, e - s); }
     }
     public class TableRowCollection
     {
@@ -65,8 +75,11 @@ namespace TXTextControl
     public class TableColumn
     {
         readonly Table table;
-        internal TableColumn(Table table, int column) { this.table = table; Column = column; }
+        internal TableColumn(Table table, int column) { this.table = table; Column = column; CellFormat = new TableCellFormat(table.format.ConvertAll(r => r[column - 1])); }
         public int Column { get; }
+        public TableCellFormat CellFormat { get; }
+        /// <summary>Selects from the column's top cell to its bottom cell.</summary>
+        public void Select() { int s = table.CellStart(1, Column), e = table.CellStart(table.RowCount, Column) + table.cells[table.RowCount - 1][Column - 1].Length; table.owner.Select(s, e - s); }
         public int Width { get => table.widths[Column - 1]; set => table.widths[Column - 1] = value; }
     }
     public class TableColumnCollection
@@ -82,6 +95,26 @@ namespace TXTextControl
         internal readonly TextControl owner;
         internal List<string[]> cells; internal List<TableCellFormat[]> format; internal int[] widths;
         internal int start;
+        internal readonly HashSet<int> headerRows = new HashSet<int>();
+        internal readonly Dictionary<int, int> minHeights = new Dictionary<int, int>();
+        /// <summary>Selects the whole table's text.</summary>
+        public void Select() => owner.Select(start, Length);
+        /// <summary>Joins the selected cells of each row into the row's first selected cell.</summary>
+        public bool MergeCells()
+        {
+            int s = owner.Selection.Start, e = s + owner.Selection.Length; bool merged = false;
+            for (int r = 1; r <= RowCount; r++)
+            {
+                var sel = new List<int>();
+                for (int c = 1; c <= ColumnCount; c++) { int cs = CellStart(r, c); if (cs + cells[r - 1][c - 1].Length >= s && cs <= e) sel.Add(c); }
+                if (sel.Count < 2) continue;
+                string text = string.Join(" ", sel.ConvertAll(c => cells[r - 1][c - 1]).FindAll(x => x.Length > 0));
+                foreach (var c in sel) cells[r - 1][c - 1] = "";
+                cells[r - 1][sel[0] - 1] = text; merged = true;
+            }
+            if (merged) { int before = owner.TextLengthOf(this); owner.ReplaceRange(start, before, Render(), this); }
+            return merged;
+        }
         internal Table(TextControl owner, int rows, int columns, int id, int start)
         {
             this.owner = owner; ID = id; this.start = start;
