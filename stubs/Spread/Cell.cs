@@ -27,7 +27,11 @@ namespace FarPoint.Win.Spread
             get => Data?.Value;
             set { if (store == sheet.store) for (int r = Row; r <= Row2; r++) for (int c = Column; c <= Column2; c++) sheet.Set(r, c, value); else Each(d => d.Value = value); }
         }
-        public string Text { get => SheetView.FormatText(Data?.Value); set => Value = store == sheet.store ? SheetView.ParseText(value) : value; }
+        public string Text
+        {
+            get => store == sheet.store ? sheet.GetText(Row, Column) : SheetView.FormatText(Data?.Value);
+            set { if (store == sheet.store) { for (int r = Row; r <= Row2; r++) for (int c = Column; c <= Column2; c++) sheet.SetText(r, c, value); } else Value = value; }
+        }
         public string Formula { get => Data?.Formula ?? ""; set => Each(d => d.Formula = value); }
         public string Note { get => Data?.Note; set => Each(d => d.Note = value); }
         public object Tag { get => Data?.Tag; set => Each(d => d.Tag = value); }

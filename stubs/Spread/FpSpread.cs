@@ -152,6 +152,12 @@ namespace FarPoint.Win.Spread
         public event EventHandler<SelectionChangedEventArgs> SelectionChanged;
         public event EventHandler<ColumnWidthChangedEventArgs> ColumnWidthChanged;
         public event EventHandler<ColumnWidthChangingEventArgs> ColumnWidthChanging;
+        public event EventHandler<ColumnViewportWidthChangedEventArgs> ColumnViewportWidthChanged;
+        public event EventHandler<ScrollTipFetchEventArgs> ScrollTipFetch;
+        /// <summary>A button or check-box cell was clicked.</summary>
+        public event EventHandler<EditorNotifyEventArgs> ButtonClicked;
+        /// <summary>An item was picked in a combo-box cell.</summary>
+        public event EventHandler<EditorNotifyEventArgs> ComboSelChange;
 
         public Control EditingControl => editor;
         public bool EditMode
@@ -316,7 +322,14 @@ namespace FarPoint.Win.Spread
                         if (s.IsSelected(r, c)) back = ControlPaint.Dark(back, 0.05f);
                         using (var b = new SolidBrush(back)) g.FillRectangle(b, rc);
                         g.DrawRectangle(grid, rc);
-                        var text = SheetView.FormatText(cell?.Value);
+                        var ct = s.CellTypeAt(r, c);
+                        if (ct is CellType.CheckBoxCellType)
+                        {
+                            var box = new Rectangle(x + 3, y + (h - 12) / 2, 12, 12);
+                            ControlPaint.DrawCheckBox(g, box, cell?.Value is bool on && on ? ButtonState.Checked : ButtonState.Normal);
+                        }
+                        else if (ct is CellType.ButtonCellType bt) { var bx = rc; bx.Inflate(-1, -1); ControlPaint.DrawButton(g, bx, ButtonState.Normal); }
+                        var text = ct is CellType.ButtonCellType btn ? btn.Text ?? "" : ct is CellType.CheckBoxCellType ? "" : ct != null ? ct.Format(cell?.Value) : SheetView.FormatText(cell?.Value);
                         if (text.Length > 0)
                         {
                             var al = cell?.HAlign ?? s.colData.Get(c)?.HAlign ?? CellHorizontalAlignment.General;
@@ -359,7 +372,9 @@ namespace FarPoint.Win.Spread
             base.OnMouseDown(e); Focus(); EndEdit(true);
             var s = ActiveSheet; if (s == null) return;
             var h = HitTest(e.X, e.Y);
+            if (h.Type == HitTestType.ColumnHeader && h.HeaderInfo.InColumnResize && e.Button == MouseButtons.Left) { resizing = h.HeaderInfo.ResizingColumn; resizeFrom = e.X; resizeWidth = s.GetColumnWidth(resizing); return; }
             if (h.Type == HitTestType.Viewport) MoveTo(h.ViewportInfo.Row, h.ViewportInfo.Column, (ModifierKeys & Keys.Shift) != 0);
+            if (h.Type == HitTestType.Viewport && e.Button == MouseButtons.Left && (ModifierKeys & Keys.Shift) == 0) ClickCellType(s, h.ViewportInfo.Row, h.ViewportInfo.Column);
             else if (h.Type == HitTestType.ColumnHeader && h.HeaderInfo.Column >= 0) { s.SetActiveCell(0, h.HeaderInfo.Column); s.AddSelection(-1, h.HeaderInfo.Column, -1, 1); OnSelectionChanged(s); }
             else if (h.Type == HitTestType.RowHeader && h.HeaderInfo.Row >= 0) { s.SetActiveCell(h.HeaderInfo.Row, 0); s.AddSelection(h.HeaderInfo.Row, -1, 1, -1); OnSelectionChanged(s); }
             if (h.Type == HitTestType.Viewport || h.Type == HitTestType.ColumnHeader || h.Type == HitTestType.RowHeader)
@@ -370,6 +385,38 @@ namespace FarPoint.Win.Spread
                 if (e.Clicks > 1 && h.Type == HitTestType.Viewport) StartEdit(null);
             }
         }
+        // ---- column resizing by dragging a header edge
+        int resizing = -1, resizeFrom; float resizeWidth;
+        protected override void OnMouseMove(MouseEventArgs e)
+        {
+            base.OnMouseMove(e); var s = ActiveSheet; if (s == null) return;
+            if (resizing >= 0) { s.SetColumnWidth(resizing, Math.Max(4f, resizeWidth + (e.X - resizeFrom) / zoom)); return; }
+            var h = HitTest(e.X, e.Y); Cursor = h.Type == HitTestType.ColumnHeader && h.HeaderInfo.InColumnResize ? Cursors.VSplit : GetCursor(CursorType.Normal);
+        }
+        protected override void OnMouseUp(MouseEventArgs e)
+        {
+            base.OnMouseUp(e); var s = ActiveSheet; if (resizing < 0 || s == null) return;
+            int col = resizing; resizing = -1; float width = s.GetColumnWidth(col);
+            var list = new List<ColumnWidthChangeExtents> { new ColumnWidthChangeExtents(col, col) };
+            s.SetColumnWidth(col, resizeWidth);
+            var changing = new ColumnWidthChangingEventArgs(view, list, (int)width); ColumnWidthChanging?.Invoke(this, changing);
+            if (changing.Cancel) return;
+            s.SetColumnWidth(col, changing.Width);
+            ColumnWidthChanged?.Invoke(this, new ColumnWidthChangedEventArgs(view, list));
+        }
+
+        /// <summary>A click on a check-box cell toggles it, on a button cell presses it; both raise ButtonClicked.</summary>
+        void ClickCellType(SheetView s, int row, int column)
+        {
+            var ct = s.CellTypeAt(row, column);
+            if (ct is CellType.CheckBoxCellType && !s.LockedAt(row, column))
+            {
+                bool on = !(s.GetValue(row, column) is bool b && b); s.SetValue(row, column, on);
+                ButtonClicked?.Invoke(this, new EditorNotifyEventArgs(view, new FpCheckBox { Checked = on }, row, column));
+            }
+            else if (ct is CellType.ButtonCellType) ButtonClicked?.Invoke(this, new EditorNotifyEventArgs(view, new FpButton(), row, column));
+        }
+
         protected override void OnMouseWheel(MouseEventArgs e)
         {
             base.OnMouseWheel(e);
@@ -438,12 +485,33 @@ namespace FarPoint.Win.Spread
         void StartEdit(string first)
         {
             var s = ActiveSheet; if (s == null || editor.Visible) return;
-            var cell = s.ActiveCell; if (cell == null || cell.Locked || s.OperationMode == OperationMode.ReadOnly) return;
+            var cell = s.ActiveCell; if (cell == null || s.LockedAt(s.ActiveRowIndex, s.ActiveColumnIndex) || s.OperationMode == OperationMode.ReadOnly) return;
             var rc = GetCellRectangle(0, 0, s.ActiveRowIndex, s.ActiveColumnIndex);
+            var ct = s.CellTypeAt(s.ActiveRowIndex, s.ActiveColumnIndex);
+            if (ct is CellType.CheckBoxCellType || ct is CellType.ButtonCellType) return;
+            if (ct is CellType.ComboBoxCellType combo) { ShowCombo(s, combo, rc); return; }
             editor.Bounds = rc; editor.Text = first ?? cell.Text; editor.Visible = true; editor.Focus();
             editor.SelectionStart = editor.Text.Length;
             EditModeOn?.Invoke(this, new EditorNotifyEventArgs(view, editor, s.ActiveRowIndex, s.ActiveColumnIndex));
         }
+        /// <summary>A drop-down list over a combo-box cell; picking an item stores it and raises ComboSelChange.</summary>
+        void ShowCombo(SheetView s, CellType.ComboBoxCellType type, Rectangle rc)
+        {
+            int row = s.ActiveRowIndex, column = s.ActiveColumnIndex;
+            var cb = new FpCombo { DropDownStyle = type.Editable ? ComboBoxStyle.DropDown : ComboBoxStyle.DropDownList, Bounds = rc, MaxDropDownItems = Math.Max(1, type.MaxDrop) };
+            cb.Items.AddRange(type.Items ?? new string[0]);
+            var cur = s.GetValue(row, column);
+            cb.SelectedIndex = type.EditorValue == CellType.EditorValue.Index && cur != null ? Math.Min(cb.Items.Count - 1, Convert.ToInt32(cur)) : cb.Items.IndexOf(SheetView.FormatText(cur));
+            cb.SelectedIndexChanged += (o, a) =>
+            {
+                if (cb.SelectedIndex < 0) return;
+                s.SetValue(row, column, type.Parse((string)cb.SelectedItem));
+                ComboSelChange?.Invoke(this, new EditorNotifyEventArgs(view, cb, row, column));
+            };
+            cb.Leave += (o, a) => { Controls.Remove(cb); cb.Dispose(); };
+            Controls.Add(cb); cb.BringToFront(); cb.Focus(); cb.DroppedDown = true;
+        }
+
         void EndEdit(bool commit)
         {
             if (!editor.Visible) return;

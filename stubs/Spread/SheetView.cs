@@ -144,8 +144,10 @@ namespace FarPoint.Win.Spread
         public object GetValue(int row, int column) => store.Get(row, column)?.Value;
         public void SetValue(int row, int column, object value) { Set(row, column, value); }
         public void SetValue(int row, int column, object value, bool ignoreFormula) { Set(row, column, value); }
-        public string GetText(int row, int column) => FormatText(store.Get(row, column)?.Value);
-        public void SetText(int row, int column, string text) { Set(row, column, ParseText(text)); }
+        /// <summary>The shown text of a cell (through its cell type, if any).</summary>
+        public string GetText(int row, int column) { var ct = CellTypeAt(row, column); var v = store.Get(row, column)?.Value; return ct != null ? ct.Format(v) : FormatText(v); }
+        /// <summary>Stores typed text: through the cell type, else a number as a number and other text as text.</summary>
+        public void SetText(int row, int column, string text) { var ct = CellTypeAt(row, column); Set(row, column, ct != null ? ct.Parse(text) : ParseText(text)); }
         public string GetFormula(int row, int column) => store.Get(row, column)?.Formula ?? "";
         public void SetFormula(int row, int column, string formula) { store.GetOrAdd(row, column).Formula = formula; }
         public string GetNote(int row, int column) => store.Get(row, column)?.Note;
@@ -158,9 +160,13 @@ namespace FarPoint.Win.Spread
             if (row < 0 || column < 0) return;
             if (row >= rowCount) RowCount = row + 1;
             if (column >= columnCount) ColumnCount = column + 1;
-            var d = store.GetOrAdd(row, column); d.Value = value is string s && s.Length == 0 ? null : value;
+            var d = store.GetOrAdd(row, column); var old = d.Value; d.Value = value is string s && s.Length == 0 ? null : value;
             owner?.Invalidate();
+            if (!Equals(old, d.Value)) CellChanged?.Invoke(this, new SheetViewEventArgs(row, column, 1, 1));
         }
+        /// <summary>The cell type that applies to a cell: its own, else its row's, its column's or the sheet default.</summary>
+        internal CellType.ICellType CellTypeAt(int row, int column) => store.Get(row, column)?.CellType ?? rowData.Get(row)?.CellType ?? colData.Get(column)?.CellType ?? DefaultStyle.CellType;
+        internal bool LockedAt(int row, int column) => store.Get(row, column)?.Locked ?? rowData.Get(row)?.Locked ?? colData.Get(column)?.Locked ?? DefaultStyle.Locked;
         internal static string FormatText(object v) => v == null ? "" : v is double d ? d.ToString(System.Globalization.CultureInfo.CurrentCulture) : Convert.ToString(v);
         /// <summary>Text typed into a general cell: a number is kept as a number, other text as text.</summary>
         internal static object ParseText(string text)
@@ -243,8 +249,10 @@ namespace FarPoint.Win.Spread
         public void SetActiveCell(int row, int column) { SetActiveCell(row, column, true); }
         public void SetActiveCell(int row, int column, bool clearSelection)
         {
+            bool moved = ActiveRowIndex != Math.Max(0, row) || ActiveColumnIndex != Math.Max(0, column);
             ActiveRowIndex = Math.Max(0, row); ActiveColumnIndex = Math.Max(0, column);
             if (clearSelection) Models.Selection.ClearSelection();
+            if (moved) ActiveCellChanged?.Invoke(this, new SheetViewEventArgs(ActiveRowIndex, ActiveColumnIndex, 1, 1));
             Models.Selection.anchorRow = ActiveRowIndex; Models.Selection.anchorColumn = ActiveColumnIndex;
             owner?.Invalidate();
         }
@@ -260,6 +268,10 @@ namespace FarPoint.Win.Spread
 
         // ---- events (raised by the control)
         public event EventHandler SelectionChanged;
+        /// <summary>A cell's value changed.</summary>
+        public event EventHandler<SheetViewEventArgs> CellChanged;
+        /// <summary>The active cell moved.</summary>
+        public event EventHandler<SheetViewEventArgs> ActiveCellChanged;
         internal void RaiseSelectionChanged() => SelectionChanged?.Invoke(this, EventArgs.Empty);
     }
 
