@@ -82,7 +82,8 @@ namespace Nevron.Chart
         public NDataSeriesObject BorderStyles { get; } = new NDataSeriesObject();
         public NDataSeriesObject DataLabelStyles { get; } = new NDataSeriesObject();
         public NDataSeriesObject MarkerStyles { get; } = new NDataSeriesObject();
-        public NFillStyle FillStyle { get; set; } = new NColorFillStyle(Color.SteelBlue);
+        /// <summary>Fill of the series (none set: the control picks a colour per series).</summary>
+        public NFillStyle FillStyle { get; set; }
         public NStrokeStyle BorderStyle { get; set; } = new NStrokeStyle();
         public NShadowStyle ShadowStyle { get; set; } = new NShadowStyle();
         public bool InflateMargins { get; set; }

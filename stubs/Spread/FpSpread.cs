@@ -18,7 +18,6 @@ namespace FarPoint.Win.Spread
         internal SheetViewCollection(FpSpread owner) { this.owner = owner; }
         protected override void InsertItem(int index, SheetView item) { item.owner = owner; base.InsertItem(index, item); owner.Invalidate(); }
         public void AddRange(SheetView[] sheets) { foreach (var s in sheets) Add(s); }
-        public int Count2 => Count;
     }
 
     /// <summary>A view of a grid as actions and event handlers see it.</summary>
@@ -319,7 +318,7 @@ namespace FarPoint.Win.Spread
                         int w = ColW(s, c); if (!s.GetColumnVisible(c)) continue;
                         var rc = new Rectangle(x, y, w, h); var cell = s.store.Get(r, c);
                         var back = cell?.BackColor ?? s.rowData.Get(r)?.BackColor ?? s.colData.Get(c)?.BackColor ?? s.DefaultStyle.BackColor;
-                        if (s.IsSelected(r, c)) back = ControlPaint.Dark(back, 0.05f);
+                        if (s.IsSelected(r, c) && !(r == s.ActiveRowIndex && c == s.ActiveColumnIndex)) back = Color.FromArgb((back.R + 2 * 200) / 3, (back.G + 2 * 220) / 3, (back.B + 2 * 245) / 3);
                         using (var b = new SolidBrush(back)) g.FillRectangle(b, rc);
                         g.DrawRectangle(grid, rc);
                         var ct = s.CellTypeAt(r, c);

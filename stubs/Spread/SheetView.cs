@@ -360,10 +360,12 @@ namespace FarPoint.Win.Spread
         public Rows Rows => new Rows(sheet, rowHeader: this);
         public Columns Columns => new Columns(sheet, header: this);
         internal readonly AxisStore rowData = new AxisStore(), colData = new AxisStore();
-        /// <summary>The text shown for the header cell at (row, index).</summary>
-        internal string Label(int row, int index)
+        /// <summary>The text shown for the header cell at (row, column): its own text, else the automatic
+        /// label (letters or numbers) of the sheet's column (column header) or row (row header).</summary>
+        internal string Label(int row, int column)
         {
-            var t = SheetView.FormatText(store.Get(row, index)?.Value);
+            var t = SheetView.FormatText(store.Get(row, column)?.Value);
+            int index = columnSide ? column : row;
             if (t.Length > 0 || AutoText == HeaderAutoText.Blank) return t;
             if (columnSide && AutoText == HeaderAutoText.Letters) { string s = ""; int n = index + 1; while (n > 0) { n--; s = (char)('A' + n % 26) + s; n /= 26; } return s; }
             return (index + 1).ToString();

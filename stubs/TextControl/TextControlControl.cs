@@ -22,7 +22,6 @@ namespace TXTextControl
         public event EventHandler InputPositionChanged;
 
         public override string Text { get => box.Text; set { box.Text = value ?? ""; Tables.Clear(); } }
-        public override Font Font { get => box.Font; set => box.Font = value; }
         public int TextLength => box.TextLength;
         public Selection Selection { get; }
         public TableCollection Tables { get; }
