@@ -3,7 +3,6 @@ using System.Linq;
 using Extreme.Collections;
 using Extreme.Mathematics;
 using Extreme.Mathematics.Implementation;
-using Extreme.Numerics;
 
 namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 {
@@ -84,7 +83,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
       }
       if ((info != 0))
       {
-        this.KC("ZSYRK ", info);
+        this.XERBLA("ZSYRK ", info);
       }
       else if (((n == 0) ||
                 (((Equals(alpha, zero) ||
@@ -314,7 +313,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
       }
       if ((info != 0))
       {
-        this.KC("ZTBMV ", info);
+        this.XERBLA("ZTBMV ", info);
         return;
       }
       else if ((n == 0))

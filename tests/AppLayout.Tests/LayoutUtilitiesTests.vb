@@ -1,0 +1,87 @@
+Imports App.Layout
+
+Public Class LayoutUtilitiesTests
+    <Fact>
+    Public Sub NormalAndTFunctionsMatchTables()
+        Assert.Equal(0.975, DistributionFunctions.NormalCdf(1.96), 4)
+        Assert.Equal(-1.6449, DistributionFunctions.NormalInverse(0.05), 4)
+        Assert.Equal(0.95, DistributionFunctions.CumulativeT(1.812, 10), 3)
+        Assert.Equal(2.228, DistributionFunctions.InverseT(0.975, 10), 3)
+        Assert.Equal(12.706, DistributionFunctions.InverseT(0.975, 1), 3)
+        ' With noncentrality 0 the noncentral t is the central one.
+        Assert.Equal(DistributionFunctions.CumulativeT(1.5, 7), DistributionFunctions.NoncentralTCdf(1.5, 7, 0), 9)
+        ' Reference values from integrating Phi(t * Sqrt(V / df) - delta) over the chi-square V.
+        Assert.Equal(0.560401, DistributionFunctions.NoncentralTCdf(2.228, 10, 2), 6)
+        Assert.Equal(0.009388, DistributionFunctions.NoncentralTCdf(-1, 5, 1.5), 6)
+    End Sub
+
+    <Fact>
+    Public Sub BinomialCdfAndItsInverse()
+        Assert.Equal(0.0546875, BinomCDF(2, 10, 0.5, 0), 9)
+        Assert.Equal(2.0, BinomCDFi(0.05, 10, 0.5, 0))
+        ' Finite population: 5 of 10 successes, sample 10 holds all of them.
+        Assert.Equal(0.0, BinomCDF(4, 10, 0.5, 10), 9)
+    End Sub
+
+    <Fact>
+    Public Sub NumericConverterReadsGoodAndBadText()
+        Dim value As Double, errorFlag As Integer
+        NumericConverter.TryParseValue("0.25", value, errorFlag)
+        Assert.Equal(0.25, value)
+        Assert.Equal(0, errorFlag)
+        NumericConverter.TryParseValue("abc", value, errorFlag)
+        Assert.Equal(1, errorFlag)
+        Assert.Equal(12.5, NumericConverter.ParseNumber("12.5xyz"))
+        Assert.Equal(0.0, NumericConverter.ParseNumber(""))
+    End Sub
+End Class
+
+Public Class IniFileTests
+    <Fact>
+    Public Sub WritesAValueAndReadsItBackFromTheFile()
+        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "ini" & Guid.NewGuid().ToString("N"))
+        Dim file As String = IO.Path.Combine(dir, "settings.ini")
+        Try
+            IniFile.Open(file)
+            IniFile.WriteValue(IniFile.IniSections.Dates, "g1", "k1", "45123", True)
+            IniFile.Flush()
+            Assert.True(IO.File.Exists(file))
+            ' Read back from the file, under the other name of the same root.
+            Assert.Equal("45123", IniFile.ReadValue(IniFile.IniSections.Machine, "g1", "k1", "0", 500))
+            Assert.Equal("0", IniFile.ReadValue(IniFile.IniSections.General, "g1", "k1", "0", 500))
+            Assert.Equal("451", IniFile.ReadValue(IniFile.IniSections.Machine, "g1", "k1", "0", 4))
+        Finally
+            IniFile.Flush()
+            If IO.Directory.Exists(dir) Then IO.Directory.Delete(dir, True)
+        End Try
+    End Sub
+End Class
+
+Public Class TemplateItemTests
+    <Fact>
+    Public Sub ItemsReadBackWithTheirTypes()
+        Dim file As String = IO.Path.GetTempFileName()
+        Try
+            Dim session As New DbSession
+            Assert.True(session.Open(FileChecker.AccessMode.Write, file, False))
+            FileChecker.WriteItem(session, 4)
+            FileChecker.WriteItem(session, "a" & vbCrLf & "b\c")
+            FileChecker.WriteItem(session, 0.1)
+            FileChecker.WriteItem(session, PanelTextCodec.Encode("x,y"))
+            session.Close()
+            Dim n As Integer, text As String = "", value As Object = Nothing, encoded As String = ""
+            Assert.True(session.Open(FileChecker.AccessMode.Read, file, False))
+            FileChecker.ReadItem(session, n)
+            FileChecker.ReadItem(session, text)
+            FileChecker.ReadItem(session, value)
+            FileChecker.ReadItem(session, encoded)
+            session.Close()
+            Assert.Equal(4, n)
+            Assert.Equal("a" & vbCrLf & "b\c", text)
+            Assert.Equal(0.1, value)
+            Assert.Equal("x,y", PanelTextCodec.Decode(encoded))
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+End Class
