@@ -7,10 +7,10 @@ using Nevron.GraphicsCore;
 
 namespace Nevron.Chart
 {
-    /// <summary>A list the program adds to and indexes.</summary>
+    /// <summary>A list the program adds to and indexes; Add gives the new item's index.</summary>
     public class NList<T> : System.Collections.ObjectModel.Collection<T>
     {
-        public void AddRange(IEnumerable<T> items) { foreach (var i in items) Add(i); }
+        public new int Add(T item) { base.Add(item); return Count - 1; }
     }
 
     /// <summary>Something placed on the control: chart, legend or label.</summary>
@@ -25,8 +25,6 @@ namespace Nevron.Chart
         public ContentAlignment FitAlignment { get; set; } = ContentAlignment.MiddleCenter;
         public BoundsMode BoundsMode { get; set; }
         public bool Visible { get; set; } = true;
-        public bool UseAutomaticSize { get; set; } = true;
-        public int ZOrder { get; set; }
         public string Name { get; set; }
         public object Tag { get; set; }
     }
@@ -57,22 +55,19 @@ namespace Nevron.Chart
     public class NLightModel
     {
         public PredefinedLightModel PredefinedLightModel { get; set; }
-        public bool EnableLighting { get; set; } = true;
         public ShadingMode ShadingMode { get; set; }
         public Color GlobalAmbientLight { get; set; } = Color.Gray;
         public void SetPredefinedLightModel(PredefinedLightModel model) => PredefinedLightModel = model;
     }
     public class NProjection
     {
-        public ProjectionType ProjectionType { get; set; }
         public float Elevation { get; set; }
         public float Rotation { get; set; }
         public float Zoom { get; set; } = 100;
-        public float Perspective { get; set; }
         public float PerspectiveAngle { get; set; }
         public float ViewerRotation { get; set; }
-        public void SetPredefinedProjection(PredefinedProjection projection) => Predefined = projection;
-        public PredefinedProjection Predefined { get; set; }
+        PredefinedProjection predefined;
+        public void SetPredefinedProjection(PredefinedProjection projection) => predefined = projection;
     }
 
     /// <summary>A chart: its axes, series, walls, light and projection.</summary>
@@ -95,12 +90,10 @@ namespace Nevron.Chart
         public float Depth { get; set; } = 50;
         public NLightModel LightModel { get; set; } = new NLightModel();
         public NProjection Projection { get; set; } = new NProjection();
-        public NLegend DisplayOnLegend { get; set; }
         public NChartLabelLayoutSettings LabelLayout { get; set; } = new NChartLabelLayoutSettings();
         public NFillStyle BackgroundFillStyle { get; set; } = new NColorFillStyle(Color.White);
     }
-    public class NCartesianChart : NChart { }
-    public class NChartLabelLayoutSettings { public bool EnableInitialPositioning { get; set; } public bool EnableLabelAdjustment { get; set; } public int MaxLayoutItems { get; set; } = 100; }
+    public class NChartLabelLayoutSettings { public bool EnableLabelAdjustment { get; set; } public int MaxLayoutItems { get; set; } = 100; }
 
     // ---- axes and scales
     public class NAxisCollection : NList<NAxis>
@@ -108,7 +101,6 @@ namespace Nevron.Chart
         readonly NChart chart;
         internal NAxisCollection(NChart chart) { this.chart = chart; }
         public NAxis this[StandardAxis axis] => this[(int)axis];
-        public NAxis AddCustomAxis(AxisOrientation orientation, AxisDockZone zone) { var a = new NAxis { Orientation = orientation, Anchor = new NDockAxisAnchor(zone) }; Add(a); return a; }
     }
     public class NAxis
     {
@@ -121,11 +113,7 @@ namespace Nevron.Chart
         public AxisClipMode ClipMode { get; set; }
         public NAxisAnchor Anchor { get; set; }
         public NList<NAxisConstLine> ConstLines { get; } = new NList<NAxisConstLine>();
-        public NList<NAxisStripe> Stripes { get; } = new NList<NAxisStripe>();
-        public NRange1DD ViewRange => (View as NRangeAxisView)?.Range;
-        public void UpdateScale() { }
     }
-    public class NAxisStripe { public double From { get; set; } public double To { get; set; } public NFillStyle FillStyle { get; set; } = new NColorFillStyle(); }
     public class NAxisConstLine
     {
         public double Value { get; set; }
@@ -135,8 +123,6 @@ namespace Nevron.Chart
         public bool Visible { get; set; } = true;
         public string Text { get; set; } = "";
         public NTextStyle TextStyle { get; set; } = new NTextStyle();
-        public NRange1DD BeginEndAxisRange { get; set; }
-        public bool EnableFromToValues { get; set; }
         public double FromValue { get; set; }
         public double ToValue { get; set; }
     }
@@ -151,23 +137,22 @@ namespace Nevron.Chart
     public abstract class NAxisAnchor { }
     public class NDockAxisAnchor : NAxisAnchor
     {
-        public NDockAxisAnchor(AxisDockZone zone) { Zone = zone; }
-        public NDockAxisAnchor(AxisDockZone zone, bool allowDockZoneChange) : this(zone) { AllowDockZoneChange = allowDockZoneChange; }
-        public NDockAxisAnchor(AxisDockZone zone, bool allowDockZoneChange, float beginPercent, float endPercent) : this(zone, allowDockZoneChange) { BeginPercent = beginPercent; EndPercent = endPercent; }
-        public AxisDockZone Zone { get; }
-        public bool AllowDockZoneChange { get; }
-        public float BeginPercent { get; set; }
-        public float EndPercent { get; set; } = 100;
+        public NDockAxisAnchor(AxisDockZone zone, bool allowDockZoneChange) { this.zone = zone; }
+        public NDockAxisAnchor(AxisDockZone zone, bool allowDockZoneChange, float beginPercent, float endPercent) : this(zone, allowDockZoneChange) { }
+        readonly AxisDockZone zone;
     }
+    /// <summary>Places an axis where it crosses other axes.</summary>
     public class NCrossAxisAnchor : NAxisAnchor
     {
-        public NCrossAxisAnchor(AxisOrientation orientation, params NAxisCrossing[] crossings) { Orientation = orientation; Crossings = crossings; }
-        public AxisOrientation Orientation { get; }
-        public NAxisCrossing[] Crossings { get; }
+        public NCrossAxisAnchor() { }
+        public NCrossAxisAnchor(AxisOrientation orientation) { this.orientation = orientation; }
+        readonly AxisOrientation orientation;
     }
     public abstract class NAxisCrossing { }
-    public class NModelAxisCrossing : NAxisCrossing { public NModelAxisCrossing(NAxis axis, float percent) { Axis = axis; Percent = percent; } public NAxis Axis { get; } public float Percent { get; } }
-    public class NValueAxisCrossing : NAxisCrossing { public NValueAxisCrossing(NAxis axis, double value) { Axis = axis; Value = value; } public NAxis Axis { get; } public double Value { get; } }
+    /// <summary>Crossing at the near, centre or far end of another axis, moved by an offset.</summary>
+    public class NModelAxisCrossing : NAxisCrossing { public NModelAxisCrossing(NAxis axis, HorzAlign alignment, NLength offset) { this.axis = axis; this.alignment = alignment; this.offset = offset; } readonly NAxis axis; readonly HorzAlign alignment; readonly NLength offset; }
+    /// <summary>Crossing at a value of another axis.</summary>
+    public class NValueAxisCrossing : NAxisCrossing { public NValueAxisCrossing(NAxis axis, double value) { this.axis = axis; this.value = value; } readonly NAxis axis; readonly double value; }
 
     public class NScaleTickStyle { public bool Visible { get; set; } = true; public NLength Length { get; set; } = new NLength(5); public NStrokeStyle LineStyle { get; set; } = new NStrokeStyle(); }
     public class NScaleGridStyle
@@ -175,7 +160,6 @@ namespace Nevron.Chart
         public NStrokeStyle LineStyle { get; set; } = new NStrokeStyle(Color.LightGray);
         readonly Dictionary<ChartWallType, bool> walls = new Dictionary<ChartWallType, bool>();
         public void SetShowAtWall(ChartWallType wall, bool show) => walls[wall] = show;
-        public bool GetShowAtWall(ChartWallType wall) => walls.TryGetValue(wall, out var s) && s;
     }
     public class NScaleTitleStyle
     {
@@ -187,10 +171,10 @@ namespace Nevron.Chart
         public NLength Offset { get; set; } = new NLength(0);
         public NScaleLabelAngle Angle { get; set; } = new NScaleLabelAngle();
     }
-    public class NScaleLabelAngle { public NScaleLabelAngle() { } public NScaleLabelAngle(float angle) { CustomAngle = angle; } public float CustomAngle { get; set; } public int LabelAngleMode { get; set; } }
+    public class NScaleLabelAngle { public NScaleLabelAngle() { } public NScaleLabelAngle(float angle) { this.angle = angle; } readonly float angle; }
     public class NScaleLabelStyle { public NTextStyle TextStyle { get; set; } = new NTextStyle(); public NScaleLabelAngle Angle { get; set; } = new NScaleLabelAngle(); public NLength Offset { get; set; } = new NLength(0); public bool Visible { get; set; } = true; public string Format { get; set; } }
     public class NScaleRulerStyle { public NStrokeStyle BorderStyle { get; set; } = new NStrokeStyle(); public NFillStyle FillStyle { get; set; } = new NColorFillStyle(); public bool Visible { get; set; } = true; }
-    public class NScaleStripStyle { public NScaleStripStyle() { } public NScaleStripStyle(NFillStyle fill, NStrokeStyle border, bool visible, double from, double to, int length, int interval) { FillStyle = fill; From = from; To = to; } public NFillStyle FillStyle { get; set; } = new NColorFillStyle(); public double From { get; set; } public double To { get; set; } }
+    public class NScaleStripStyle { public NScaleStripStyle() { } public NScaleStripStyle(NFillStyle fill, NStrokeStyle border, bool visible, double from, double to, int length, int interval) { FillStyle = fill; } public NFillStyle FillStyle { get; set; } = new NColorFillStyle(); }
     public class NScaleStripStyleCollection : NList<NScaleStripStyle> { }
 
     /// <summary>How an axis scale is laid out and drawn.</summary>
@@ -206,7 +190,6 @@ namespace Nevron.Chart
         public NScaleGridStyle MajorGridStyle { get; set; } = new NScaleGridStyle();
         public NScaleGridStyle MinorGridStyle { get; set; } = new NScaleGridStyle();
         public NScaleStripStyleCollection StripStyles { get; } = new NScaleStripStyleCollection();
-        public bool Invert { get; set; }
         internal NAxis axis;
         /// <summary>Start and end of the value range of the axis this scale is on.</summary>
         public double Minimum => (axis?.View as NRangeAxisView)?.Range?.Begin ?? 0;
@@ -214,12 +197,6 @@ namespace Nevron.Chart
     }
     public class NStandardScaleConfigurator : NScaleConfigurator
     {
-        public int MinorTickCount { get; set; }
-        public double MajorTickStep { get; set; }
-        public bool RoundToTickMin { get; set; } = true;
-        public bool RoundToTickMax { get; set; } = true;
-        public NList<double> CustomMajorTicks { get; } = new NList<double>();
-        public int MajorTickMode { get; set; }
     }
     public class NLinearScaleConfigurator : NStandardScaleConfigurator { }
     public class NLogarithmicScaleConfigurator : NStandardScaleConfigurator { public double LogarithmBase { get; set; } = 10; }
@@ -227,6 +204,5 @@ namespace Nevron.Chart
     {
         public bool AutoLabels { get; set; } = true;
         public NList<string> Labels { get; } = new NList<string>();
-        public bool DisplayDataPointsBetweenTicks { get; set; } = true;
     }
 }

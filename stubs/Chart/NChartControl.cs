@@ -16,8 +16,6 @@ namespace Nevron.Chart.WinForm
     public class NLegendCollection : NList<NLegend> { }
     public class NLabelCollection : NList<NLabel>
     {
-        public NLabel AddHeader(string text) { var l = new NLabel(text) { DockMode = PanelDockMode.Top }; Add(l); return l; }
-        public NLabel AddFooter(string text) { var l = new NLabel(text) { DockMode = PanelDockMode.Bottom }; Add(l); return l; }
     }
     public class NPanelCollection : NList<NPanel> { }
 
@@ -68,7 +66,6 @@ namespace Nevron.Chart.WinForm
             public Cursor DefaultCursor { get => owner.Cursor; set => owner.Cursor = value ?? Cursors.Default; }
         }
     }
-    public class NChartSettings { public bool JitterMode { get; set; } public int RenderSurface { get; set; } public bool EnableJittering { get; set; } public int ShapeRenderingMode { get; set; } }
 
     /// <summary>Writes the control's picture to a file.</summary>
     public class NImageExporter
@@ -85,7 +82,6 @@ namespace Nevron.Chart.WinForm
                 bmp.Save(fileName, format?.Format ?? System.Drawing.Imaging.ImageFormat.Png);
             }
         }
-        public void SaveToImageFile(string fileName, INImageFormat format) => SaveToFile(fileName, new NSize(owner.Width, owner.Height), new NResolution(96, 96), format);
     }
 
     public class NChartControl : Control
@@ -93,7 +89,7 @@ namespace Nevron.Chart.WinForm
         public NChartControl()
         {
             SetStyle(ControlStyles.AllPaintingInWmPaint | ControlStyles.OptimizedDoubleBuffer | ControlStyles.UserPaint | ControlStyles.ResizeRedraw, true);
-            Charts.Add(new NCartesianChart()); Legends.Add(new NLegend { DockMode = PanelDockMode.Right });
+            Charts.Add(new NChart()); Legends.Add(new NLegend { DockMode = PanelDockMode.Right });
             View = new NChartView(this); ImageExporter = new NImageExporter(this); Document = new NDocument(this);
         }
         public NChartCollection Charts { get; } = new NChartCollection();
@@ -102,12 +98,9 @@ namespace Nevron.Chart.WinForm
         public NPanelCollection Panels { get; } = new NPanelCollection();
         public NController Controller { get; } = new NController();
         public NChartView View { get; }
-        public NChartSettings Settings { get; } = new NChartSettings();
         public NImageExporter ImageExporter { get; }
         public NBackgroundStyle BackgroundStyle { get; set; } = new NBackgroundStyle();
         public NDocument Document { get; }
-        public bool InteractivityEnabled { get; set; } = true;
-        public bool AutoRefresh { get; set; }
         /// <summary>Takes out all charts, legends, labels and panels.</summary>
         public void Clear() { Charts.Clear(); Legends.Clear(); Labels.Clear(); Panels.Clear(); Invalidate(); }
 

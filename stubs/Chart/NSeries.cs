@@ -10,9 +10,12 @@ namespace Nevron.Chart
     /// <summary>Values of a series.</summary>
     public class NDataSeriesDouble : List<double>
     {
+        /// <summary>How empty (NaN) values are shown.</summary>
+        public NEmptyDataPoints EmptyDataPoints { get; } = new NEmptyDataPoints();
         public void Add(object value) => base.Add(value == null || value is DBNull ? double.NaN : Convert.ToDouble(value));
         public void AddRange(double[] values) => base.AddRange(values);
     }
+    public class NEmptyDataPoints { public EmptyDataPointsValueMode ValueMode { get; set; } }
     public class NDataSeriesString : List<string> { }
     public class NDataSeriesObject : List<object> { }
 
@@ -23,12 +26,9 @@ namespace Nevron.Chart
         public bool Visible { get; set; }
         public string Format { get; set; } = "<value>";
         public NTextStyle TextStyle { get; set; } = new NTextStyle();
-        public NLength ArrowLength { get; set; } = new NLength(0);
         public NStrokeStyle ArrowStrokeStyle { get; set; } = new NStrokeStyle();
-        public bool ArrowVisible { get; set; }
         public ContentAlignment ContentAlignment { get; set; }
         public int VertAlign { get; set; }
-        public bool UseValueForTextOrientation { get; set; }
     }
     public class NMarkerStyle
     {
@@ -39,7 +39,6 @@ namespace Nevron.Chart
         public NLength Depth { get; set; } = new NLength(5);
         public NFillStyle FillStyle { get; set; } = new NColorFillStyle(Color.Black);
         public NStrokeStyle BorderStyle { get; set; } = new NStrokeStyle();
-        public bool AutoDepth { get; set; } = true;
     }
 
     /// <summary>One value of a series with its label and styles.</summary>
@@ -64,7 +63,6 @@ namespace Nevron.Chart
     {
         public SeriesLegendMode Mode { get; set; } = SeriesLegendMode.Series;
         public string Format { get; set; } = "<label>";
-        public NLegend DisplayOnLegend { get; set; }
         public NTextStyle TextStyle { get; set; } = new NTextStyle();
     }
 
@@ -85,9 +83,7 @@ namespace Nevron.Chart
         /// <summary>Fill of the series (none set: the control picks a colour per series).</summary>
         public NFillStyle FillStyle { get; set; }
         public NStrokeStyle BorderStyle { get; set; } = new NStrokeStyle();
-        public NShadowStyle ShadowStyle { get; set; } = new NShadowStyle();
         public bool InflateMargins { get; set; }
-        public void ClearDataPoints() { Values.Clear(); Labels.Clear(); FillStyles.Clear(); BorderStyles.Clear(); DataLabelStyles.Clear(); MarkerStyles.Clear(); }
         /// <summary>Adds a point: its value, label and styles.</summary>
         public virtual void AddDataPoint(NDataPoint point)
         {
@@ -97,6 +93,8 @@ namespace Nevron.Chart
     public class NSeries : NSeriesBase
     {
         public NMarkerStyle Marker { get; set; } = new NMarkerStyle();
+        /// <summary>Indexes of the chart axes the series is drawn against.</summary>
+        public int[] HorizontalAxes { get; set; } = { 1 };
         public MultiLineMode MultiLineMode { get; set; }
         public MultiBarMode MultiBarMode { get; set; }
         public EmptyDataPointsValueMode EmptyDataPointsValueMode { get; set; }
@@ -124,12 +122,9 @@ namespace Nevron.Chart
         public BarShape BarShape { get; set; }
         public float WidthPercent { get; set; } = 70;
         public float DepthPercent { get; set; } = 50;
-        public float GapPercent { get; set; } = 10;
         public SeriesOriginMode OriginMode { get; set; }
         public double Origin { get; set; }
         public bool HasBottomEdge { get; set; } = true;
-        public bool HasTopEdge { get; set; } = true;
-        public NLength BarEdgePercent { get; set; } = new NLength(15);
     }
     public class NPointSeries : NXYZScatterSeries
     {
@@ -138,17 +133,13 @@ namespace Nevron.Chart
         public NLength Width { get; set; } = new NLength(5);
         public NLength Height { get; set; } = new NLength(5);
         public NLength Depth { get; set; } = new NLength(5);
-        public bool UseZValues3 { get; set; }
     }
     public class NMeshSurfaceSeries : NSeries
     {
         public NMeshSurfaceData Data { get; } = new NMeshSurfaceData();
         public SurfaceFrameMode FrameMode { get; set; }
         public SurfaceFillMode FillMode { get; set; }
-        public bool SmoothPalette { get; set; }
         public NStrokeStyle FrameStrokeStyle { get; set; } = new NStrokeStyle();
-        public bool SyncPaletteWithAxisScale { get; set; }
-        public bool DrawFlat { get; set; }
         public ShadingMode ShadingMode { get; set; }
     }
     /// <summary>Grid of x, y, z values of a mesh surface.</summary>
@@ -156,8 +147,6 @@ namespace Nevron.Chart
     {
         double[,,] v = new double[0, 0, 3];
         public void SetGridSize(int sizeX, int sizeZ) => v = new double[sizeX, sizeZ, 3];
-        public int GridSizeX => v.GetLength(0);
-        public int GridSizeZ => v.GetLength(1);
         public void SetValue(int x, int z, double y, double xValue, double zValue) { v[x, z, 0] = xValue; v[x, z, 1] = y; v[x, z, 2] = zValue; }
         public double GetValue(int x, int z) => v[x, z, 1];
     }
@@ -168,7 +157,7 @@ namespace Nevron.Chart
         public NSeriesBase Add(SeriesType type)
         {
             NSeriesBase s = type == SeriesType.Bar ? new NBarSeries() : type == SeriesType.Line ? new NLineSeries() : type == SeriesType.MeshSurface ? new NMeshSurfaceSeries() : type == SeriesType.Point ? (NSeriesBase)new NPointSeries() : new NSeries();
-            Add(s); return s;
+            base.Add(s); return s;
         }
     }
 
@@ -226,9 +215,6 @@ namespace Nevron.Chart.Windows
     public abstract class NTool { public bool Enabled { get; set; } = true; }
     public class NSelectorTool : NTool { }
     public class NTrackballTool : NTool { }
-    public class NToolCollection : Nevron.Chart.NList<NTool>
-    {
-        public new int Add(NTool tool) { base.Add(tool); return Count - 1; }
-    }
+    public class NToolCollection : Nevron.Chart.NList<NTool> { }
     public class NController { public NToolCollection Tools { get; } = new NToolCollection(); public object Selection { get; set; } }
 }

@@ -20,7 +20,6 @@ namespace Nevron.Chart
     public enum SeriesLegendMode { None, Series, DataPoints, SeriesLogic }
     public enum PredefinedLightModel { None, NorthernLights, ShinyTopLeft, ShinyCameraLight, GlitterTopLeft, SoftTopLeft, MetallicLustre }
     public enum PredefinedProjection { Orthogonal, Perspective, PerspectiveTilted, OrthogonalHalfElevated }
-    public enum ProjectionType { Orthogonal, Perspective }
     public enum ShadingMode { Flat, Smooth }
     public enum ConstLineMode { Line, Plane }
     public enum ProjectionPlane { MinX, MaxX, MinY, MaxY, MinZ, MaxZ }

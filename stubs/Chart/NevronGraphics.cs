@@ -13,9 +13,9 @@ namespace Nevron.GraphicsCore
         public NLength(float value, NGraphicsUnit unit) { Value = value; MeasurementUnit = unit; }
         public NLength(float value, NRelativeUnit unit) { Value = value; RelativeUnit = unit; IsRelative = true; }
         public float Value { get; set; }
-        public NGraphicsUnit MeasurementUnit { get; set; } = NGraphicsUnit.Point;
-        public NRelativeUnit RelativeUnit { get; set; }
-        public bool IsRelative { get; set; }
+        internal NGraphicsUnit MeasurementUnit = NGraphicsUnit.Point;
+        internal NRelativeUnit RelativeUnit;
+        internal bool IsRelative;
         /// <summary>In pixels of a drawing whose parent is parentPixels long.</summary>
         internal float Pixels(float parentPixels) => IsRelative ? Value * parentPixels / 100f : MeasurementUnit == NGraphicsUnit.Point ? Value * 96f / 72f : Value;
         public static implicit operator NLength(float value) => new NLength(value);
@@ -51,7 +51,6 @@ namespace Nevron.GraphicsCore
 
     public interface INImageFormat { System.Drawing.Imaging.ImageFormat Format { get; } }
     public class NPngImageFormat : INImageFormat { public System.Drawing.Imaging.ImageFormat Format => System.Drawing.Imaging.ImageFormat.Png; }
-    public class NBitmapImageFormat : INImageFormat { public System.Drawing.Imaging.ImageFormat Format => System.Drawing.Imaging.ImageFormat.Bmp; }
 
     public enum LinePattern { Solid, Dash, Dot, DashDot, DashDotDot }
 
@@ -71,7 +70,7 @@ namespace Nevron.GraphicsCore
     /// <summary>How an area is filled; a colour fill unless said otherwise.</summary>
     public class NFillStyle
     {
-        public virtual Color GetPrimaryColor() => Color.Empty;
+        internal virtual Color GetPrimaryColor() => Color.Empty;
         public int Transparency { get; set; }
     }
     public class NColorFillStyle : NFillStyle
@@ -79,15 +78,7 @@ namespace Nevron.GraphicsCore
         public NColorFillStyle() { }
         public NColorFillStyle(Color color) { Color = color; }
         public Color Color { get; set; } = Color.White;
-        public override Color GetPrimaryColor() => Color;
-    }
-    public class NGradientFillStyle : NFillStyle
-    {
-        public NGradientFillStyle() { }
-        public NGradientFillStyle(Color begin, Color end) { BeginColor = begin; EndColor = end; }
-        public Color BeginColor { get; set; } = Color.White;
-        public Color EndColor { get; set; } = Color.Gray;
-        public override Color GetPrimaryColor() => BeginColor;
+        internal override Color GetPrimaryColor() => Color;
     }
 
     public class NFontStyle
@@ -96,7 +87,7 @@ namespace Nevron.GraphicsCore
         public NFontStyle(string name, float size) { Name = name; EmSize = new NLength(size); }
         public NFontStyle(string name, float size, FontStyle style) : this(name, size) { Style = style; }
         public string Name { get; set; } = "Arial";
-        public NLength EmSize { get; set; } = new NLength(9);
+        internal NLength EmSize = new NLength(9);
         public FontStyle Style { get; set; }
         internal Font ToFont() { try { return new Font(Name, Math.Max(1f, EmSize.Value), Style); } catch (ArgumentException) { return new Font(FontFamily.GenericSansSerif, Math.Max(1f, EmSize.Value), Style); } }
     }
@@ -121,8 +112,6 @@ namespace Nevron.GraphicsCore
     {
         public Color Color { get; set; } = Color.Black;
         public NLength Width { get; set; } = new NLength(1);
-        public NLength InnerBorderWidth { get; set; } = new NLength(0);
-        public NLength OuterBorderWidth { get; set; } = new NLength(0);
         public NStrokeStyle BorderStyle { get; set; } = new NStrokeStyle();
     }
     /// <summary>Area behind a text.</summary>
@@ -133,5 +122,4 @@ namespace Nevron.GraphicsCore
         public NStandardFrameStyle StandardFrameStyle { get; set; } = new NStandardFrameStyle();
         public int Shape { get; set; }
     }
-    public class NShadowStyle { public Color Color { get; set; } = Color.Gray; public NPointL Offset { get; set; } = new NPointL(); public int Type { get; set; } }
 }

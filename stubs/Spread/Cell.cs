@@ -39,7 +39,6 @@ namespace FarPoint.Win.Spread
         public Color BackColor { get => Data?.BackColor ?? Color.Empty; set => Each(d => d.BackColor = value); }
         public Color ForeColor { get => Data?.ForeColor ?? Color.Empty; set => Each(d => d.ForeColor = value); }
         public bool Locked { get => Data?.Locked ?? false; set => Each(d => d.Locked = value); }
-        public bool CanFocus { get => Data?.CanFocus ?? true; set => Each(d => d.CanFocus = value); }
         public CellHorizontalAlignment HorizontalAlignment { get => Data?.HAlign ?? CellHorizontalAlignment.General; set => Each(d => d.HAlign = value); }
         public CellVerticalAlignment VerticalAlignment { get => Data?.VAlign ?? CellVerticalAlignment.General; set => Each(d => d.VAlign = value); }
         public CellType.ICellType CellType { get => Data?.CellType; set => Each(d => d.CellType = value); }
@@ -49,8 +48,6 @@ namespace FarPoint.Win.Spread
         public int ColumnSpan { get => Data?.ColumnSpan ?? 1; set => store.GetOrAdd(Row, Column).ColumnSpan = value; }
         public int RowSpan { get => Data?.RowSpan ?? 1; set => store.GetOrAdd(Row, Column).RowSpan = value; }
         public void ResetBackColor() => Each(d => d.BackColor = null);
-        public void ResetForeColor() => Each(d => d.ForeColor = null);
-        public void ResetFont() => Each(d => d.Font = null);
     }
 
     /// <summary>sheet.Cells(row, column) and sheet.Cells(row, column, row2, column2).</summary>
@@ -89,7 +86,6 @@ namespace FarPoint.Win.Spread
         public Color BackColor { get => G?.BackColor ?? Color.Empty; set => Each(d => d.BackColor = value); }
         public Color ForeColor { get => G?.ForeColor ?? Color.Empty; set => Each(d => d.ForeColor = value); }
         public void ResetBackColor() => Each(d => d.BackColor = null);
-        public void ResetForeColor() => Each(d => d.ForeColor = null);
         public CellHorizontalAlignment HorizontalAlignment { get => G?.HAlign ?? CellHorizontalAlignment.General; set => Each(d => d.HAlign = value); }
         public CellVerticalAlignment VerticalAlignment { get => G?.VAlign ?? CellVerticalAlignment.General; set => Each(d => d.VAlign = value); }
         public CellType.ICellType CellType { get => G?.CellType; set => Each(d => d.CellType = value); }
@@ -124,7 +120,6 @@ namespace FarPoint.Win.Spread
         public Color BackColor { get => G?.BackColor ?? Color.Empty; set => Each(d => d.BackColor = value); }
         public Color ForeColor { get => G?.ForeColor ?? Color.Empty; set => Each(d => d.ForeColor = value); }
         public void ResetBackColor() => Each(d => d.BackColor = null);
-        public void ResetForeColor() => Each(d => d.ForeColor = null);
         public CellHorizontalAlignment HorizontalAlignment { get => G?.HAlign ?? CellHorizontalAlignment.General; set => Each(d => d.HAlign = value); }
         public CellVerticalAlignment VerticalAlignment { get => G?.VAlign ?? CellVerticalAlignment.General; set => Each(d => d.VAlign = value); }
         public CellType.ICellType CellType { get => G?.CellType; set => Each(d => d.CellType = value); }
@@ -132,8 +127,6 @@ namespace FarPoint.Win.Spread
         public object Renderer { get => G?.Renderer; set => Each(d => d.Renderer = value); }
         public object Tag { get => G?.Tag; set => Each(d => d.Tag = value); }
         public void Remove() => sheet.RemoveColumns(Index, Index2 - Index + 1);
-        public bool AllowAutoSort { get => G?.Sortable ?? false; set => Each(d => d.Sortable = value); }
-        public float GetPreferredWidth() => sheet.GetPreferredColumnWidth(Index);
     }
 
     public class Rows

@@ -20,7 +20,6 @@ namespace FarPoint.Win.Spread.CellType
         public object Clone() => MemberwiseClone();
         public object Tag { get; set; }
     }
-    public class GeneralCellType : BaseCellType { }
     public enum EditorValue { Item, Index, ItemData }
     public class TextCellType : BaseCellType
     {
@@ -29,35 +28,24 @@ namespace FarPoint.Win.Spread.CellType
         public bool WordWrap { get; set; }
         public int MaxLength { get; set; } = 255;
         public bool ReadOnly { get; set; }
-        public CharacterCasing CharacterCasing { get; set; }
-    }
-    public class NumberCellType : BaseCellType
-    {
-        public int DecimalPlaces { get; set; } = -1;
-        public override string Format(object value) => value is IFormattable f && DecimalPlaces >= 0 ? f.ToString("F" + DecimalPlaces, null) : base.Format(value);
     }
     public class ButtonCellType : BaseCellType
     {
         public string Text { get; set; }
         public Image Picture { get; set; }
         public ButtonTextAlign TextAlign { get; set; }
-        public Color ButtonColor { get; set; } = SystemColors.Control;
         public int ShadowSize { get; set; } = 1;
         public TextOrientation TextOrientation { get; set; }
     }
     public class ComboBoxCellType : BaseCellType
     {
         public string[] Items { get; set; } = new string[0];
-        public string[] ItemData { get; set; }
-        public bool Editable { get; set; }
-        public int MaxDrop { get; set; } = 8;
         /// <summary>What the cell keeps when an item is picked: its text, its index or its ItemData.</summary>
         public EditorValue EditorValue { get; set; }
         public override object Parse(string text)
         {
             int i = Array.IndexOf(Items ?? new string[0], text);
             if (EditorValue == EditorValue.Index) return i >= 0 ? (object)i : null;
-            if (EditorValue == EditorValue.ItemData) return i >= 0 && ItemData != null && i < ItemData.Length ? ItemData[i] : null;
             return base.Parse(text);
         }
     }
@@ -65,7 +53,6 @@ namespace FarPoint.Win.Spread.CellType
     {
         public string TextTrue { get; set; }
         public string TextFalse { get; set; }
-        public bool ThreeState { get; set; }
         /// <summary>Pictures for the states (unchecked, checked, indeterminate, ... as the caller numbers them).</summary>
         public Image[] Picture { get; } = new Image[6];
         public ButtonTextAlign TextAlign { get; set; }
@@ -119,11 +106,8 @@ namespace FarPoint.Win.Spread
         public bool ShowPrintDialog { get; set; }
         public bool Preview { get; set; }
         public bool UseMax { get; set; } = true;
-        public bool SmartPrintRules { get; set; }
         public string Header { get; set; } = "";
         public string Footer { get; set; } = "";
-        public string JobName { get; set; } = "";
-        public string Printer { get; set; }
         public int ZoomFactor { get; set; } = 1;
         public int RowStart { get; set; }
         public int RowEnd { get; set; }
@@ -140,7 +124,7 @@ namespace FarPoint.Win.Spread
         public int FooterHeight { get; set; }
         public PrintMargin Margin { get; set; } = new PrintMargin();
     }
-    public class PrintMargin { public int Top { get; set; } = 50; public int Bottom { get; set; } = 50; public int Left { get; set; } = 50; public int Right { get; set; } = 50; public int Header { get; set; } public int Footer { get; set; } }
+    public class PrintMargin { public int Top { get; set; } public int Bottom { get; set; } public int Left { get; set; } public int Right { get; set; } }
 }
 
 namespace FarPoint.Win

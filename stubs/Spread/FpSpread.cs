@@ -61,7 +61,6 @@ namespace FarPoint.Win.Spread
             editor.KeyDown += EditorKeyDown;
             Controls.Add(editor);
         }
-        public FpSpread(LegacyBehaviors behaviors) : this() { }
 
         public void BeginInit() { }
         public void EndInit() { }
@@ -72,19 +71,15 @@ namespace FarPoint.Win.Spread
             get => Sheets.Count == 0 ? null : Sheets[Math.Min(activeSheetIndex, Sheets.Count - 1)];
             set { int i = Sheets.IndexOf(value); if (i < 0 && value != null) { Sheets.Add(value); i = Sheets.Count - 1; } if (i >= 0) ActiveSheetIndex = i; }
         }
-        public int ActiveSheetIndex { get => activeSheetIndex; set { activeSheetIndex = value; TopRow = LeftColumn = 0; Invalidate(); ActiveSheetChanged?.Invoke(this, EventArgs.Empty); } }
+        int ActiveSheetIndex { get => activeSheetIndex; set { activeSheetIndex = value; TopRow = LeftColumn = 0; Invalidate(); } }
         public UndoManager UndoManager { get; }
         public bool AllowUndo { get; set; } = true;
         public bool AllowUserZoom { get; set; } = true;
         public bool AllowDragDrop { get; set; }
         public bool AllowDragFill { get; set; }
         public bool AllowCellOverflow { get; set; }
-        public bool AllowColumnMove { get; set; }
         public bool AutoClipboard { get; set; } = true;
-        public bool EditModePermanent { get; set; }
         public bool EditModeReplace { get; set; }
-        public bool MoveActiveOnFocus { get; set; } = true;
-        public bool RetainSelectionBlock { get; set; } = true;
         public BorderStyle BorderStyle { get; set; } = BorderStyle.Fixed3D;
         public ClipboardOptions ClipboardOptions { get; set; }
         public SplitBoxPolicy ColumnSplitBoxPolicy { get; set; }
@@ -95,9 +90,7 @@ namespace FarPoint.Win.Spread
         public ScrollTipPolicy ScrollTipPolicy { get; set; }
         public object FocusRenderer { get; set; }
         public object InterfaceRenderer { get; set; }
-        public object VerticalScrollBar { get; set; }
         public object HorizontalScrollBar { get; set; }
-        public object TextTipPolicy { get; set; }
         public object Skin { get; set; }
 
         float zoom => ActiveSheet?.ZoomFactor ?? 1f;
@@ -115,7 +108,7 @@ namespace FarPoint.Win.Spread
         public SelectionBlockOptions SelectionBlockOptions { get => ActiveSheet?.SelectionBlockOptions ?? SelectionBlockOptions.Cells; set { foreach (var s in Sheets) s.SelectionBlockOptions = value; } }
         readonly Dictionary<CursorType, Cursor> cursors = new Dictionary<CursorType, Cursor>();
         public void SetCursor(CursorType type, Cursor cursor) { cursors[type] = cursor; if (type == CursorType.Normal) Cursor = cursor ?? Cursors.Default; }
-        public Cursor GetCursor(CursorType type) => cursors.TryGetValue(type, out var c) ? c : Cursors.Default;
+        Cursor GetCursor(CursorType type) => cursors.TryGetValue(type, out var c) ? c : Cursors.Default;
         /// <summary>Prints the sheet (as its PrintInfo says) on the default printer.</summary>
         public void PrintSheet(SheetView sheet)
         {
@@ -139,16 +132,7 @@ namespace FarPoint.Win.Spread
         public void PrintSheet(int sheetIndex) => PrintSheet(Sheets[sheetIndex]);
 
         // ---- events the program handles
-        public event EventHandler ActiveSheetChanged;
         public event EventHandler<EnterCellEventArgs> EnterCell;
-        public event EventHandler<LeaveCellEventArgs> LeaveCell;
-        public event EventHandler<CellClickEventArgs> CellClick;
-        public event EventHandler<CellClickEventArgs> CellDoubleClick;
-        public event EventHandler<EditorNotifyEventArgs> EditChange;
-        public event EventHandler<EditorNotifyEventArgs> EditModeOn;
-        public event EventHandler<EditorNotifyEventArgs> EditModeOff;
-        public event EventHandler<ChangeEventArgs> Change;
-        public event EventHandler<SelectionChangedEventArgs> SelectionChanged;
         public event EventHandler<ColumnWidthChangedEventArgs> ColumnWidthChanged;
         public event EventHandler<ColumnWidthChangingEventArgs> ColumnWidthChanging;
         public event EventHandler<ColumnViewportWidthChangedEventArgs> ColumnViewportWidthChanged;
@@ -181,18 +165,15 @@ namespace FarPoint.Win.Spread
             int hw = HeaderW(s), hh = HeaderH(s); return new Rectangle(hw, hh, Math.Max(0, ClientSize.Width - hw), Math.Max(0, ClientSize.Height - hh));
         }
         /// <summary>The grid shows one viewport; extra viewports are counted but share it.</summary>
-        int extraColumnViewports, extraRowViewports;
-        public void AddViewport(int rowViewportIndex, int columnViewportIndex) { if (rowViewportIndex == -1) extraColumnViewports++; else extraRowViewports++; }
-        public void RemoveViewport(int rowViewportIndex, int columnViewportIndex) { if (rowViewportIndex == -1) extraColumnViewports = Math.Max(0, extraColumnViewports - 1); else extraRowViewports = Math.Max(0, extraRowViewports - 1); }
+        int extraColumnViewports;
+        public void AddViewport(int rowViewportIndex, int columnViewportIndex) { if (rowViewportIndex == -1) extraColumnViewports++; }
+        public void RemoveViewport(int rowViewportIndex, int columnViewportIndex) { if (rowViewportIndex == -1) extraColumnViewports = Math.Max(0, extraColumnViewports - 1); }
         readonly Dictionary<int, int> preferredWidths = new Dictionary<int, int>();
         public void SetViewportPreferredWidth(int columnViewportIndex, int width) => preferredWidths[columnViewportIndex] = width;
-        public int GetRowViewportCount() => 1 + extraRowViewports;
         public int GetColumnViewportCount() => 1 + extraColumnViewports;
         public int GetActiveRowViewportIndex() => 0;
         public int GetActiveColumnViewportIndex() => 0;
         public int GetViewportPreferredWidth(int columnViewportIndex) => preferredWidths.TryGetValue(columnViewportIndex, out var w) ? w : Width;
-        public int GetViewportPreferredHeight(int rowViewportIndex) => Height;
-        public SpreadView GetRootWorkbook() => view;
         public void ShowActiveCell(VerticalPosition v, HorizontalPosition h)
         {
             var s = ActiveSheet; if (s == null) return;
@@ -223,26 +204,22 @@ namespace FarPoint.Win.Spread
             else if (column < LeftColumn) LeftColumn = column; else if (column >= LeftColumn + cols) LeftColumn = column - cols + 1;
             LeftColumn = Math.Max(0, LeftColumn); Invalidate();
         }
-        public void ShowCell(int rowViewportIndex, int columnViewportIndex, int row, int column, VerticalPosition v, HorizontalPosition h) { TopRow = Math.Max(0, row); LeftColumn = Math.Max(0, column); Invalidate(); }
 
         // ---- input and action maps
         readonly Dictionary<InputMapMode, InputMap> inputMaps = new Dictionary<InputMapMode, InputMap>();
         ActionMap actionMap = new ActionMap();
         public InputMap GetInputMap(InputMapMode mode) { if (!inputMaps.TryGetValue(mode, out var m)) inputMaps[mode] = m = new InputMap(); return m; }
-        public void SetInputMap(InputMapMode mode, InputMap map) => inputMaps[mode] = map;
         public ActionMap GetActionMap() => actionMap;
-        public void SetActionMap(ActionMap map) => actionMap = map ?? new ActionMap();
 
         // ---- clipboard (tab separated text, as other programs use it)
-        public void ClipboardCopy() => ClipboardCopy(ClipboardCopyOptions.All);
-        public void ClipboardCopy(ClipboardCopyOptions options) { var s = ActiveSheet; if (s != null) CopyBlock(s, SelectedBlock(s)); }
+        public void ClipboardCopy() { var s = ActiveSheet; if (s != null) CopyBlock(s, SelectedBlock(s)); }
         internal static void CopyBlock(SheetView s, CellRange r)
         {
             var sb = new System.Text.StringBuilder();
             for (int i = 0; i < r.RowCount; i++) { for (int j = 0; j < r.ColumnCount; j++) { if (j > 0) sb.Append('\t'); sb.Append(s.GetText(r.Row + i, r.Column + j)); } sb.Append("\r\n"); }
             try { if (sb.Length > 0) Clipboard.SetText(sb.ToString()); } catch (Exception) { }
         }
-        public void ClipboardCut() { ClipboardCopy(); var s = ActiveSheet; if (s == null) return; var r = SelectedBlock(s); s.ClearRange(r.Row, r.Column, r.RowCount, r.ColumnCount, true); }
+        internal void ClipboardCut() { ClipboardCopy(); var s = ActiveSheet; if (s == null) return; var r = SelectedBlock(s); s.ClearRange(r.Row, r.Column, r.RowCount, r.ColumnCount, true); }
         public void ClipboardPaste() => ClipboardPaste(ClipboardPasteOptions.All);
         public void ClipboardPaste(ClipboardPasteOptions options)
         {
@@ -376,13 +353,7 @@ namespace FarPoint.Win.Spread
             if (h.Type == HitTestType.Viewport && e.Button == MouseButtons.Left && (ModifierKeys & Keys.Shift) == 0) ClickCellType(s, h.ViewportInfo.Row, h.ViewportInfo.Column);
             else if (h.Type == HitTestType.ColumnHeader && h.HeaderInfo.Column >= 0) { s.SetActiveCell(0, h.HeaderInfo.Column); s.AddSelection(-1, h.HeaderInfo.Column, -1, 1); OnSelectionChanged(s); }
             else if (h.Type == HitTestType.RowHeader && h.HeaderInfo.Row >= 0) { s.SetActiveCell(h.HeaderInfo.Row, 0); s.AddSelection(h.HeaderInfo.Row, -1, 1, -1); OnSelectionChanged(s); }
-            if (h.Type == HitTestType.Viewport || h.Type == HitTestType.ColumnHeader || h.Type == HitTestType.RowHeader)
-            {
-                int row = h.Type == HitTestType.Viewport ? h.ViewportInfo.Row : h.HeaderInfo?.Row ?? -1, col = h.Type == HitTestType.Viewport ? h.ViewportInfo.Column : h.HeaderInfo?.Column ?? -1;
-                var args = new CellClickEventArgs(view, row, col, e.X, e.Y, e.Button, h.Type == HitTestType.ColumnHeader, h.Type == HitTestType.RowHeader);
-                if (e.Clicks > 1) CellDoubleClick?.Invoke(this, args); else CellClick?.Invoke(this, args);
-                if (e.Clicks > 1 && h.Type == HitTestType.Viewport) StartEdit(null);
-            }
+            if (e.Clicks > 1 && h.Type == HitTestType.Viewport) StartEdit(null);
         }
         // ---- column resizing by dragging a header edge
         int resizing = -1, resizeFrom; float resizeWidth;
@@ -466,8 +437,6 @@ namespace FarPoint.Win.Spread
             if (extend) { s.ActiveRowIndex = row; s.ActiveColumnIndex = column; s.Models.Selection.ExtendSelection(row, column); }
             else
             {
-                var leave = new LeaveCellEventArgs(view, s.ActiveRowIndex, s.ActiveColumnIndex, row, column);
-                LeaveCell?.Invoke(this, leave); if (leave.Cancel) return;
                 s.SetActiveCell(row, column);
                 EnterCell?.Invoke(this, new EnterCellEventArgs(view, row, column));
             }
@@ -476,8 +445,7 @@ namespace FarPoint.Win.Spread
         }
         void OnSelectionChanged(SheetView s)
         {
-            var r = s.SelectionCount > 0 ? s.GetSelection(s.SelectionCount - 1) : new CellRange(s.ActiveRowIndex, s.ActiveColumnIndex, 1, 1);
-            SelectionChanged?.Invoke(this, new SelectionChangedEventArgs(view, r)); s.RaiseSelectionChanged(); Invalidate();
+            Invalidate();
         }
 
         // ---- editing: a text box over the active cell; on commit the text goes through the undo manager
@@ -491,13 +459,12 @@ namespace FarPoint.Win.Spread
             if (ct is CellType.ComboBoxCellType combo) { ShowCombo(s, combo, rc); return; }
             editor.Bounds = rc; editor.Text = first ?? cell.Text; editor.Visible = true; editor.Focus();
             editor.SelectionStart = editor.Text.Length;
-            EditModeOn?.Invoke(this, new EditorNotifyEventArgs(view, editor, s.ActiveRowIndex, s.ActiveColumnIndex));
         }
         /// <summary>A drop-down list over a combo-box cell; picking an item stores it and raises ComboSelChange.</summary>
         void ShowCombo(SheetView s, CellType.ComboBoxCellType type, Rectangle rc)
         {
             int row = s.ActiveRowIndex, column = s.ActiveColumnIndex;
-            var cb = new FpCombo { DropDownStyle = type.Editable ? ComboBoxStyle.DropDown : ComboBoxStyle.DropDownList, Bounds = rc, MaxDropDownItems = Math.Max(1, type.MaxDrop) };
+            var cb = new FpCombo { DropDownStyle = ComboBoxStyle.DropDownList, Bounds = rc };
             cb.Items.AddRange(type.Items ?? new string[0]);
             var cur = s.GetValue(row, column);
             cb.SelectedIndex = type.EditorValue == CellType.EditorValue.Index && cur != null ? Math.Min(cb.Items.Count - 1, Convert.ToInt32(cur)) : cb.Items.IndexOf(SheetView.FormatText(cur));
@@ -519,10 +486,7 @@ namespace FarPoint.Win.Spread
             {
                 var action = new CellEditUndoAction(s, s.ActiveRowIndex, s.ActiveColumnIndex, editor.Text);
                 if (AllowUndo) UndoManager.PerformUndoAction(action); else action.PerformUndoAction(view);
-                EditChange?.Invoke(this, new EditorNotifyEventArgs(view, editor, s.ActiveRowIndex, s.ActiveColumnIndex));
-                Change?.Invoke(this, new ChangeEventArgs(view, s.ActiveRowIndex, s.ActiveColumnIndex));
             }
-            EditModeOff?.Invoke(this, new EditorNotifyEventArgs(view, editor, s?.ActiveRowIndex ?? 0, s?.ActiveColumnIndex ?? 0));
             Focus();
         }
         void EditorKeyDown(object sender, KeyEventArgs e)
@@ -530,24 +494,18 @@ namespace FarPoint.Win.Spread
             if (e.KeyCode == Keys.Escape) { EndEdit(false); e.Handled = true; }
             else if (e.KeyCode == Keys.Enter || e.KeyCode == Keys.Tab) { EndEdit(true); MoveTo(ActiveSheet.ActiveRowIndex + (e.KeyCode == Keys.Enter ? 1 : 0), ActiveSheet.ActiveColumnIndex + (e.KeyCode == Keys.Tab ? 1 : 0), false); e.Handled = e.SuppressKeyPress = true; }
         }
-        public void StopCellEditing() => EndEdit(true);
-        public void CancelCellEditing() => EndEdit(false);
         internal SpreadView View => view;
     }
 
-    public enum ClipboardCopyOptions { All, AsString, AsStringSkipHidden }
     public enum CursorType { Normal, ColumnHeader, RowHeader, ColumnResize, RowResize, Corner, DragDrop, LockedCell }
-    public enum LegacyBehaviors { None }
 
     public class HitTestInformation
     {
         public HitTestType Type { get; set; }
-        public ViewportHitTestInformation ViewportInfo { get; set; }
+        internal ViewportHitTestInformation ViewportInfo { get; set; }
         public HeaderHitTestInformation HeaderInfo { get; set; }
-        public HeaderHitTestInformation ColumnHeaderInfo => Type == HitTestType.ColumnHeader ? HeaderInfo : null;
-        public HeaderHitTestInformation RowHeaderInfo => Type == HitTestType.RowHeader ? HeaderInfo : null;
     }
-    public class ViewportHitTestInformation { public ViewportHitTestInformation(int row, int column) { Row = row; Column = column; } public int Row { get; } public int Column { get; } }
+    internal class ViewportHitTestInformation { public ViewportHitTestInformation(int row, int column) { Row = row; Column = column; } public int Row { get; } public int Column { get; } }
     public class HeaderHitTestInformation
     {
         public HeaderHitTestInformation(int row, int column, int resizingColumn = -1) { Row = row; Column = column; ResizingColumn = resizingColumn; }

@@ -13,11 +13,11 @@ namespace FarPoint.Win.Spread
     internal class CellData
     {
         public object Value; public string Formula; public string Note; public object Tag;
-        public Font Font; public Color? BackColor, ForeColor; public bool? Locked; public bool? CanFocus;
+        public Font Font; public Color? BackColor, ForeColor; public bool? Locked;
         public CellHorizontalAlignment? HAlign; public CellVerticalAlignment? VAlign;
         public CellType.ICellType CellType; public int ColumnSpan = 1, RowSpan = 1;
         public CellData Copy() => (CellData)MemberwiseClone();
-        public void CopyFrom(CellData d) { Value = d.Value; Formula = d.Formula; Note = d.Note; Tag = d.Tag; Font = d.Font; BackColor = d.BackColor; ForeColor = d.ForeColor; Locked = d.Locked; CanFocus = d.CanFocus; HAlign = d.HAlign; VAlign = d.VAlign; CellType = d.CellType; Renderer = d.Renderer; Editor = d.Editor; ColumnSpan = d.ColumnSpan; RowSpan = d.RowSpan; }
+        public void CopyFrom(CellData d) { Value = d.Value; Formula = d.Formula; Note = d.Note; Tag = d.Tag; Font = d.Font; BackColor = d.BackColor; ForeColor = d.ForeColor; Locked = d.Locked; HAlign = d.HAlign; VAlign = d.VAlign; CellType = d.CellType; Renderer = d.Renderer; Editor = d.Editor; ColumnSpan = d.ColumnSpan; RowSpan = d.RowSpan; }
         public object Renderer; public object Editor;
     }
 
@@ -93,7 +93,6 @@ namespace FarPoint.Win.Spread
         public void ShowActiveCell(VerticalPosition v, HorizontalPosition h) => owner?.ShowActiveCell(v, h);
         /// <summary>Joins a block of cells into one shown cell.</summary>
         public void AddSpanCell(int row, int column, int rowCount, int columnCount) { var d = store.GetOrAdd(row, column); d.RowSpan = rowCount; d.ColumnSpan = columnCount; }
-        public void RemoveSpanCell(int row, int column) { var d = store.Get(row, column); if (d != null) d.RowSpan = d.ColumnSpan = 1; }
         /// <summary>Copies the selected block to the clipboard as tab-separated text.</summary>
         public void ClipboardCopy() => FpSpread.CopyBlock(this, FpSpread.SelectedBlock(this));
         /// <summary>Pastes at the active cell: a CellInfoRange (with its row/column settings) from data, else its text.</summary>
@@ -148,12 +147,7 @@ namespace FarPoint.Win.Spread
         public string GetText(int row, int column) { var ct = CellTypeAt(row, column); var v = store.Get(row, column)?.Value; return ct != null ? ct.Format(v) : FormatText(v); }
         /// <summary>Stores typed text: through the cell type, else a number as a number and other text as text.</summary>
         public void SetText(int row, int column, string text) { var ct = CellTypeAt(row, column); Set(row, column, ct != null ? ct.Parse(text) : ParseText(text)); }
-        public string GetFormula(int row, int column) => store.Get(row, column)?.Formula ?? "";
-        public void SetFormula(int row, int column, string formula) { store.GetOrAdd(row, column).Formula = formula; }
-        public string GetNote(int row, int column) => store.Get(row, column)?.Note;
         public void SetNote(int row, int column, string note) { store.GetOrAdd(row, column).Note = note; }
-        public object GetTag(int row, int column) => store.Get(row, column)?.Tag;
-        public void SetTag(int row, int column, object tag) { store.GetOrAdd(row, column).Tag = tag; }
 
         internal void Set(int row, int column, object value)
         {
@@ -197,8 +191,6 @@ namespace FarPoint.Win.Spread
 
         public int NonEmptyRowCount { get { int n = 0; foreach (var kv in store.All()) if (kv.Value.Value != null || kv.Value.Formula != null) n = Math.Max(n, kv.Key.r + 1); return n; } }
         public int NonEmptyColumnCount { get { int n = 0; foreach (var kv in store.All()) if (kv.Value.Value != null || kv.Value.Formula != null) n = Math.Max(n, kv.Key.c + 1); return n; } }
-        public int GetLastNonEmptyRow(NonEmptyItemFlag flag) => NonEmptyRowCount - 1;
-        public int GetLastNonEmptyColumn(NonEmptyItemFlag flag) => NonEmptyColumnCount - 1;
 
         // ---- rows and columns
         public void AddRows(int row, int count)
@@ -227,18 +219,13 @@ namespace FarPoint.Win.Spread
         }
         public float GetColumnWidth(int column) => colData.Get(column)?.Size ?? Columns.Default.Width;
         public void SetColumnWidth(int column, float width) { colData.GetOrAdd(column).Size = width; owner?.Invalidate(); }
-        public float GetRowHeight(int row) => rowData.Get(row)?.Size ?? Rows.Default.Height;
+        internal float GetRowHeight(int row) => rowData.Get(row)?.Size ?? Rows.Default.Height;
         public void SetRowHeight(int row, float height) { rowData.GetOrAdd(row).Size = height; owner?.Invalidate(); }
-        public string GetColumnLabel(int row, int column) => ColumnHeader.Cells[row, column].Text;
         public void SetColumnLabel(int row, int column, string label) => ColumnHeader.Cells[row, column].Text = label;
-        public string GetRowLabel(int row, int column) => RowHeader.Cells[row, column].Text;
         public void SetRowLabel(int row, int column, string label) => RowHeader.Cells[row, column].Text = label;
-        public bool GetColumnVisible(int column) => colData.Get(column)?.Visible ?? true;
-        public void SetColumnVisible(int column, bool visible) => colData.GetOrAdd(column).Visible = visible;
-        public bool GetRowVisible(int row) => rowData.Get(row)?.Visible ?? true;
-        public void SetRowVisible(int row, bool visible) => rowData.GetOrAdd(row).Visible = visible;
+        internal bool GetColumnVisible(int column) => colData.Get(column)?.Visible ?? true;
+        internal bool GetRowVisible(int row) => rowData.Get(row)?.Visible ?? true;
         public float GetPreferredRowHeight(int row) => Rows.Default.Height;
-        public float GetPreferredColumnWidth(int column) { float w = 20; for (int r = 0; r < NonEmptyRowCount; r++) w = Math.Max(w, GetText(r, column).Length * 7 + 6); return w; }
 
         // ---- active cell and selection
         public int ActiveRowIndex { get; set; }
@@ -267,15 +254,12 @@ namespace FarPoint.Win.Spread
         public override string ToString() => SheetName;
 
         // ---- events (raised by the control)
-        public event EventHandler SelectionChanged;
         /// <summary>A cell's value changed.</summary>
         public event EventHandler<SheetViewEventArgs> CellChanged;
         /// <summary>The active cell moved.</summary>
         public event EventHandler<SheetViewEventArgs> ActiveCellChanged;
-        internal void RaiseSelectionChanged() => SelectionChanged?.Invoke(this, EventArgs.Empty);
     }
 
-    public enum NonEmptyItemFlag { Data, Style, Tag, Formula }
 
     /// <summary>A copy of a block of cells (values and formats), to put back with ClipboardPaste.</summary>
     [Serializable]
@@ -352,10 +336,7 @@ namespace FarPoint.Win.Spread
         public int ColumnCount { get; set; }
         public bool Visible { get; set; } = true;
         public HeaderAutoText AutoText { get; set; } = HeaderAutoText.Letters;
-        public int AutoTextIndex { get; set; } = -1;
         public StyleInfo DefaultStyle { get; set; } = new StyleInfo();
-        public Color HorizontalGridLine { get; set; }
-        public Color VerticalGridLine { get; set; }
         public Cells Cells => new Cells(sheet, store);
         public Rows Rows => new Rows(sheet, rowHeader: this);
         public Columns Columns => new Columns(sheet, header: this);

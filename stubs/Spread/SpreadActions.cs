@@ -20,12 +20,12 @@ namespace FarPoint.Win.Spread
         public Keystroke(Keys keyCode, Keys modifiers) { KeyCode = keyCode; Modifiers = modifiers; }
         public Keystroke(Keys keyCode, Keys modifiers, bool onKeyRelease) : this(keyCode, modifiers) { }
         /// <summary>A typed character.</summary>
-        public Keystroke(char keyChar) { KeyChar = keyChar; }
-        public char KeyChar { get; }
+        public Keystroke(char keyChar) { keyChar_ = keyChar; }
+        readonly char keyChar_;
         public Keys KeyCode { get; }
-        public Keys Modifiers { get; }
-        public override bool Equals(object obj) => obj is Keystroke k && k.KeyCode == KeyCode && k.Modifiers == Modifiers && k.KeyChar == KeyChar;
-        public override int GetHashCode() => (int)KeyCode ^ ((int)Modifiers << 1) ^ KeyChar;
+        internal Keys Modifiers { get; }
+        public override bool Equals(object obj) => obj is Keystroke k && k.KeyCode == KeyCode && k.Modifiers == Modifiers && k.keyChar_ == keyChar_;
+        public override int GetHashCode() => (int)KeyCode ^ ((int)Modifiers << 1) ^ keyChar_;
     }
 
     public class InputMap
@@ -73,45 +73,12 @@ namespace FarPoint.Win.Spread
         public int Row { get; }
         public int Column { get; }
     }
-    public class LeaveCellEventArgs : SpreadViewEventArgs
-    {
-        public LeaveCellEventArgs(SpreadView view, int row, int column, int newRow, int newColumn) : base(view) { Row = row; Column = column; NewRow = newRow; NewColumn = newColumn; }
-        public int Row { get; }
-        public int Column { get; }
-        public int NewRow { get; }
-        public int NewColumn { get; }
-        public bool Cancel { get; set; }
-    }
-    public class CellClickEventArgs : SpreadViewEventArgs
-    {
-        public CellClickEventArgs(SpreadView view, int row, int column, int x, int y, MouseButtons button, bool columnHeader, bool rowHeader) : base(view)
-        { Row = row; Column = column; X = x; Y = y; Button = button; ColumnHeader = columnHeader; RowHeader = rowHeader; }
-        public int Row { get; }
-        public int Column { get; }
-        public int X { get; }
-        public int Y { get; }
-        public MouseButtons Button { get; }
-        public bool ColumnHeader { get; }
-        public bool RowHeader { get; }
-        public bool Cancel { get; set; }
-    }
     public class EditorNotifyEventArgs : SpreadViewEventArgs
     {
         public EditorNotifyEventArgs(SpreadView view, Control editingControl, int row, int column) : base(view) { EditingControl = editingControl; Row = row; Column = column; }
         public Control EditingControl { get; }
         public int Row { get; }
         public int Column { get; }
-    }
-    public class ChangeEventArgs : SpreadViewEventArgs
-    {
-        public ChangeEventArgs(SpreadView view, int row, int column) : base(view) { Row = row; Column = column; }
-        public int Row { get; }
-        public int Column { get; }
-    }
-    public class SelectionChangedEventArgs : SpreadViewEventArgs
-    {
-        public SelectionChangedEventArgs(SpreadView view, CellRange range) : base(view) { Range = range; }
-        public CellRange Range { get; }
     }
     /// <summary>A block of a sheet that changed.</summary>
     public class SheetViewEventArgs : EventArgs
@@ -158,6 +125,5 @@ namespace FarPoint.Win.Spread
         /// <summary>The column scrolled to (-1 when scrolling up or down).</summary>
         public int Column { get; }
         public string TipText { get; set; }
-        public bool ShowTip { get; set; } = true;
     }
 }

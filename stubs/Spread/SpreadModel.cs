@@ -23,7 +23,6 @@ namespace FarPoint.Win.Spread.Model
             return rowsOk && colsOk && (allowEmpty || (RowCount != 0 && ColumnCount != 0));
         }
         public bool IntersectColumn(int column) => Column == -1 || (column >= Column && column < Column + ColumnCount);
-        public bool IntersectRow(int row) => Row == -1 || (row >= Row && row < Row + RowCount);
         public bool Contains(int row, int column) =>
             (Row == -1 || (row >= Row && row < Row + RowCount)) && (Column == -1 || (column >= Column && column < Column + ColumnCount));
     }
@@ -90,8 +89,6 @@ namespace FarPoint.Win.Spread.Model
         public CellRange GetSelection(int index) => index >= 0 && index < ranges.Count ? ranges[index] : null;
         public CellRange[] GetSelections() => ranges.ToArray();
         public bool IsSelected(int row, int column) { foreach (var r in ranges) if (r.Contains(row, column)) return true; return false; }
-        public bool IsAnyCellInRowSelected(int row) { foreach (var r in ranges) if (r.Row == -1 || (row >= r.Row && row < r.Row + r.RowCount)) return true; return false; }
-        public bool IsAnyCellInColumnSelected(int column) { foreach (var r in ranges) if (r.Column == -1 || (column >= r.Column && column < r.Column + r.ColumnCount)) return true; return false; }
     }
 
     /// <summary>The models of a sheet, as far as the program reaches them.</summary>

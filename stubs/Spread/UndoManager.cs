@@ -28,7 +28,6 @@ namespace FarPoint.Win.Spread.UndoRedo
         internal UndoManager(FpSpread owner) { this.owner = owner; }
         public ArrayList UndoList { get; } = new ArrayList();
         public ArrayList RedoList { get; } = new ArrayList();
-        public int MaxUndoCount { get; set; } = 100;
         public bool CanUndo => UndoList.Count > 0;
         public bool CanRedo => RedoList.Count > 0;
         public event EventHandler ActionComplete;
@@ -42,7 +41,6 @@ namespace FarPoint.Win.Spread.UndoRedo
             if (action == null || !action.SaveState()) return false;
             if (!action.PerformUndoAction(Sender)) return false;
             UndoList.Add(action); RedoList.Clear();
-            while (MaxUndoCount > 0 && UndoList.Count > MaxUndoCount) UndoList.RemoveAt(0);
             ActionComplete?.Invoke(this, EventArgs.Empty); owner?.Invalidate();
             return true;
         }
@@ -83,7 +81,7 @@ namespace FarPoint.Win.Spread.UndoRedo
     public abstract class BlockUndoAction : UndoAction
     {
         protected SheetView sheet; protected CellRange range; object[,] saved;
-        protected static SheetView SheetOf(object sender) => (sender as SpreadView)?.GetSheetView();
+        private protected static SheetView SheetOf(object sender) => (sender as SpreadView)?.GetSheetView();
         protected void Keep(SheetView s, CellRange r) { sheet = s; range = r; saved = s.GetValues(r.Row, r.Column, r.RowCount, r.ColumnCount); }
         public override bool Undo(object sender)
         {

@@ -60,14 +60,9 @@ namespace TXTextControl
             set => On(() => box.SelectionAlignment = value == HorizontalAlignment.Center ? System.Windows.Forms.HorizontalAlignment.Center : value == HorizontalAlignment.Right ? System.Windows.Forms.HorizontalAlignment.Right : System.Windows.Forms.HorizontalAlignment.Left);
         }
         /// <summary>Left indent in twips.</summary>
-        public int LeftIndent { get => box.SelectionIndent * 15; set => On(() => box.SelectionIndent = value / 15); }
-        public int RightIndent { get => box.SelectionRightIndent * 15; set => On(() => box.SelectionRightIndent = value / 15); }
-        public int HangingIndent { get => box.SelectionHangingIndent * 15; set => On(() => box.SelectionHangingIndent = value / 15); }
         public int[] TabPositions { get => Array.ConvertAll(box.SelectionTabs ?? new int[0], t => t * 15); set => On(() => box.SelectionTabs = Array.ConvertAll(value ?? new int[0], t => t / 15)); }
         public TabType[] TabTypes { get; set; } = new TabType[0];
         public int LineSpacing { get; set; } = 100;
-        public int TopDistance { get; set; }
-        public int BottomDistance { get; set; }
     }
 
     /// <summary>The selected text (or the caret) and its formatting.</summary>
@@ -88,7 +83,6 @@ namespace TXTextControl
         /// <summary>Font size in twips (points times 20).</summary>
         public int FontSize { get => (int)Math.Round(Current.SizeInPoints * 20); set { if (value > 0) box.SelectionFont = new Font(Current.FontFamily, value / 20f, Current.Style); } }
         public Color ForeColor { get => box.SelectionColor; set => box.SelectionColor = value; }
-        public Color TextBackColor { get => box.SelectionBackColor; set => box.SelectionBackColor = value; }
         public ParagraphFormat ParagraphFormat { get => new ParagraphFormat(box); set { if (value != null) { var p = new ParagraphFormat(box); p.Alignment = value.Alignment; } } }
     }
 
@@ -99,9 +93,8 @@ namespace TXTextControl
         public string TargetName { get; set; }
         public string Name => TargetName;
         public int Start { get; internal set; }
-        public bool Deleteable { get; set; } = true;
     }
-    public class DocumentTargetCollection : IEnumerable
+    public class DocumentTargetCollection
     {
         readonly TextControl owner; readonly List<DocumentTarget> items = new List<DocumentTarget>();
         internal DocumentTargetCollection(TextControl owner) { this.owner = owner; }
@@ -111,7 +104,6 @@ namespace TXTextControl
         public void Clear() => items.Clear();
         public int Count => items.Count;
         public DocumentTarget this[int index] => items[index];
-        public IEnumerator GetEnumerator() => items.GetEnumerator();
     }
 
     /// <summary>A page-number field of a header or footer.</summary>
@@ -121,7 +113,6 @@ namespace TXTextControl
         public PageNumberField(int startNumber, NumberFormat format) { StartNumber = startNumber; NumberFormat = format; }
         public NumberFormat NumberFormat { get; set; }
         public int StartNumber { get; set; } = 1;
-        public bool ShowNumberOfPages { get; set; }
         public string Text(int page) { int n = StartNumber + page - 1; return NumberFormat == NumberFormat.Letters ? ((char)('a' + (n - 1) % 26)).ToString() : NumberFormat == NumberFormat.CapitalLetters ? ((char)('A' + (n - 1) % 26)).ToString() : n.ToString(); }
     }
     public class PageNumberFieldCollection : List<PageNumberField> { public new bool Add(PageNumberField field) { base.Add(field); return true; } }
@@ -159,7 +150,7 @@ namespace TXTextControl
         public PageNumberFieldCollection PageNumberFields { get; } = new PageNumberFieldCollection();
         public string Text => box.Text;
     }
-    public class HeaderFooterCollection : IEnumerable
+    public class HeaderFooterCollection
     {
         readonly Dictionary<HeaderFooterType, HeaderFooter> items = new Dictionary<HeaderFooterType, HeaderFooter>();
         /// <summary>Adds a header or footer for each type flag set.</summary>
@@ -171,7 +162,6 @@ namespace TXTextControl
         public HeaderFooter GetItem(HeaderFooterType type) => items.TryGetValue(type, out var h) ? h : null;
         public void Remove(HeaderFooterType type) => items.Remove(type);
         public int Count => items.Count;
-        public IEnumerator GetEnumerator() => items.Values.GetEnumerator();
     }
 
     /// <summary>A line of the shown text and its bounds (in twips).</summary>
@@ -209,41 +199,15 @@ namespace TXTextControl
         public int Start { get; }
         public int Length { get; }
     }
-    public class PageCollection : IEnumerable
+    public class PageCollection
     {
         readonly List<Page> pages;
         internal PageCollection(List<Page> pages) { this.pages = pages; }
         public int Count => pages.Count;
         /// <summary>Page by number, from 1.</summary>
         public Page Item(int number) => pages[Math.Max(0, Math.Min(pages.Count - 1, number - 1))];
-        public IEnumerator GetEnumerator() => pages.GetEnumerator();
     }
 
-    /// <summary>An image placed in the text.</summary>
-    public class Image
-    {
-        public Image() { }
-        public Image(System.Drawing.Image image) { Picture = image; }
-        public System.Drawing.Image Picture { get; set; }
-        public string FileName { get; set; }
-        public int HorizontalScaling { get; set; } = 100;
-        public int VerticalScaling { get; set; } = 100;
-        public bool Sizeable { get; set; } = true;
-        public bool Moveable { get; set; } = true;
-        public string Name { get; set; }
-    }
-    public class ImageCollection : List<Image>
-    {
-        readonly TextControl owner;
-        internal ImageCollection(TextControl owner) { this.owner = owner; }
-        /// <summary>Puts the image at the input position (as a picture in the rich text).</summary>
-        public new bool Add(Image image) => Add(image, -1);
-        public bool Add(Image image, int textPosition)
-        {
-            base.Add(image);
-            var pic = image.Picture ?? (image.FileName != null && System.IO.File.Exists(image.FileName) ? System.Drawing.Image.FromFile(image.FileName) : null);
-            if (pic != null) owner.InsertPicture(pic, textPosition);
-            return true;
-        }
-    }
+    /// <summary>An image for the text (made by the program, not yet placed).</summary>
+    public class Image { }
 }

@@ -15,11 +15,9 @@ namespace TXTextControl
         {
             Controls.Add(box);
             Selection = new Selection(box); Tables = new TableCollection(this); DocumentTargets = new DocumentTargetCollection(this);
-            Lines = new LineCollection(box); Paragraphs = new ParagraphCollection(box); Images = new ImageCollection(this);
+            Lines = new LineCollection(box); Paragraphs = new ParagraphCollection(box);
             box.TextChanged += (s, e) => OnTextChanged(e);
-            box.SelectionChanged += (s, e) => InputPositionChanged?.Invoke(this, EventArgs.Empty);
         }
-        public event EventHandler InputPositionChanged;
 
         public override string Text { get => box.Text; set { box.Text = value ?? ""; Tables.Clear(); } }
         public int TextLength => box.TextLength;
@@ -29,7 +27,6 @@ namespace TXTextControl
         public HeaderFooterCollection HeadersAndFooters { get; } = new HeaderFooterCollection();
         public new LineCollection Lines { get; }
         public ParagraphCollection Paragraphs { get; }
-        public ImageCollection Images { get; }
         public PageSize PageSize { get; set; } = new PageSize();
         public PageMargins PageMargins { get; set; } = new PageMargins();
         public bool Landscape { get; set; }
@@ -89,13 +86,6 @@ namespace TXTextControl
         }
         /// <summary>Length of the table's text as it stands in the box (before a re-render).</summary>
         internal int TextLengthOf(Table t) { int end = t.start; foreach (var row in t.cells) { end = box.Text.IndexOf('\n', end); if (end < 0) return box.TextLength - t.start; end++; } return end - t.start; }
-        internal void InsertPicture(System.Drawing.Image picture, int textPosition)
-        {
-            if (textPosition >= 0) box.Select(textPosition, 0);
-            object saved = null; try { saved = Clipboard.GetDataObject(); } catch (Exception) { }
-            try { Clipboard.SetImage(picture); box.Paste(); } catch (Exception) { }
-            try { if (saved != null) Clipboard.SetDataObject(saved); } catch (Exception) { }
-        }
 
         /// <summary>Writes the document: rich text, plain text, or HTML (the text in a page).</summary>
         public void Save(string fileName, StreamType type)
@@ -104,13 +94,10 @@ namespace TXTextControl
             else if (type == StreamType.HTMLFormat) System.IO.File.WriteAllText(fileName, "<html><body><pre>" + System.Net.WebUtility.HtmlEncode(box.Text) + "</pre></body></html>");
             else box.SaveFile(fileName, RichTextBoxStreamType.RichText);
         }
-        public void Save(out string text, StringStreamType type) { text = type == StringStreamType.PlainText ? box.Text : box.Rtf; }
         public void Load(string fileName, StreamType type)
         {
             Tables.Clear();
             if (type == StreamType.PlainText) box.LoadFile(fileName, RichTextBoxStreamType.PlainText); else box.LoadFile(fileName, RichTextBoxStreamType.RichText);
         }
-        public void Load(string text, StringStreamType type) { Tables.Clear(); if (type == StringStreamType.PlainText) box.Text = text; else box.Rtf = text; }
     }
-    public enum StringStreamType { RichTextFormat = 1, PlainText = 2, HTMLFormat = 4 }
 }

@@ -26,8 +26,6 @@ namespace TXTextControl
         public System.Drawing.Color RightBorderColor { get => Get("rc", System.Drawing.Color.Black); set => Set("rc", value); }
         public System.Drawing.Color TopBorderColor { get => Get("tc", System.Drawing.Color.Black); set => Set("tc", value); }
         public System.Drawing.Color BottomBorderColor { get => Get("bc", System.Drawing.Color.Black); set => Set("bc", value); }
-        public int LeftTextDistance { get => Get("ld", 0); set => Set("ld", value); }
-        public int RightTextDistance { get => Get("rd", 0); set => Set("rd", value); }
         public System.Drawing.Color BackColor { get => Get("back", System.Drawing.Color.White); set => Set("back", value); }
     }
 
@@ -166,7 +164,7 @@ namespace TXTextControl
         }
     }
 
-    public class TableCollection : IEnumerable
+    public class TableCollection
     {
         readonly TextControl owner; readonly List<Table> tables = new List<Table>();
         internal TableCollection(TextControl owner) { this.owner = owner; }
@@ -193,6 +191,5 @@ namespace TXTextControl
         internal void Clear() => tables.Clear();
         /// <summary>Keeps each table's start right after text before it changed length by delta.</summary>
         internal void Shift(int position, int delta, Table except) { foreach (var t in tables) if (t != except && t.start >= position) t.start += delta; }
-        public IEnumerator GetEnumerator() => tables.GetEnumerator();
     }
 }
