@@ -425,9 +425,26 @@ namespace FarPoint.Win.Spread
                 if (inputMaps.TryGetValue(mode, out var m))
                 {
                     var name = m.Get(key); if (name == null) continue;
-                    var a = actionMap.Get(name); if (a == null) return SpreadActions.None.Equals(name);
+                    var a = actionMap.Get(name); if (a == null) return RunBuiltIn(name);
                     a.PerformAction(view); return true;
                 }
+            return false;
+        }
+        /// <summary>The grid's own actions, by name; false for a name it does not know.</summary>
+        bool RunBuiltIn(object name)
+        {
+            var s = ActiveSheet; if (s == null) return false;
+            int r = s.ActiveRowIndex, c = s.ActiveColumnIndex;
+            int lastRow = Math.Max(0, s.NonEmptyRowCount - 1), lastCol = Math.Max(0, s.NonEmptyColumnCount - 1);
+            int lastColInRow = 0; for (int j = s.ColumnCount - 1; j >= 0; j--) if (s.GetValue(r, j) != null) { lastColInRow = j; break; }
+            if (SpreadActions.None.Equals(name)) return true;
+            if (SpreadActions.ClearCell.Equals(name)) { if (!s.LockedAt(r, c)) s.SetValue(r, c, null); return true; }
+            if (SpreadActions.MoveToNextRow.Equals(name)) { MoveTo(r + 1, c, false); return true; }
+            if (SpreadActions.MoveToPreviousRow.Equals(name)) { MoveTo(r - 1, c, false); return true; }
+            if (SpreadActions.MoveToLastCellWithData.Equals(name)) { MoveTo(lastRow, lastCol, false); return true; }
+            if (SpreadActions.ExtendToLastCellWithData.Equals(name)) { MoveTo(lastRow, lastCol, true); return true; }
+            if (SpreadActions.MoveToLastColumnWithData.Equals(name)) { MoveTo(r, lastColInRow, false); return true; }
+            if (SpreadActions.ExtendToLastColumnWithData.Equals(name)) { MoveTo(r, lastColInRow, true); return true; }
             return false;
         }
         void MoveTo(int row, int column, bool extend)
