@@ -180,7 +180,6 @@ namespace Nevron.Chart
         public int ColCount { get; set; }
         public NSizeL MarkSize { get; set; } = new NSizeL(8, 8);
         public NList<NLegendItemCellData> Items { get; } = new NList<NLegendItemCellData>();
-        public LegendMarkShape MarkShape { get; set; } = LegendMarkShape.Rectangle;
         public NMarginsL CellMargins { get; set; } = new NMarginsL();
         public NLength MarkYOffset { get; set; } = new NLength(0);
         public NLength TextOffset { get; set; } = new NLength(2);

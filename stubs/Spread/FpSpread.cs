@@ -90,7 +90,6 @@ namespace FarPoint.Win.Spread
         public ScrollTipPolicy ScrollTipPolicy { get; set; }
         public object FocusRenderer { get; set; }
         public object InterfaceRenderer { get; set; }
-        public object HorizontalScrollBar { get; set; }
         public object Skin { get; set; }
 
         float zoom => ActiveSheet?.ZoomFactor ?? 1f;

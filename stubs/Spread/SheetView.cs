@@ -182,7 +182,7 @@ namespace FarPoint.Win.Spread
         public void ClearRange(int row, int column, int rowCount, int columnCount) => ClearRange(row, column, rowCount, columnCount, false);
 
         /// <summary>Values of a block, [row, column] from (row, column).</summary>
-        public object[,] GetValues(int row, int column, int rowCount, int columnCount)
+        internal object[,] GetValues(int row, int column, int rowCount, int columnCount)
         {
             var a = new object[rowCount, columnCount];
             for (int r = 0; r < rowCount; r++) for (int c = 0; c < columnCount; c++) a[r, c] = GetValue(row + r, column + c);
@@ -250,7 +250,6 @@ namespace FarPoint.Win.Spread
         public void ClearSelection() { Models.Selection.ClearSelection(); owner?.Invalidate(); }
         public bool IsSelected(int row, int column) => Models.Selection.IsSelected(row, column);
 
-        public SheetView Clone() { var s = (SheetView)MemberwiseClone(); return s; }
         public override string ToString() => SheetName;
 
         // ---- events (raised by the control)
