@@ -12,12 +12,13 @@ namespace Nevron.Chart
     {
         /// <summary>How empty (NaN) values are shown.</summary>
         public NEmptyDataPoints EmptyDataPoints { get; } = new NEmptyDataPoints();
-        public void Add(object value) => base.Add(value == null || value is DBNull ? double.NaN : Convert.ToDouble(value));
-        public void AddRange(double[] values) => base.AddRange(values);
+        /// <summary>Adds a value (Nothing or DBNull as an empty point) and gives its index.</summary>
+        public int Add(object value) { base.Add(value == null || value is DBNull ? double.NaN : Convert.ToDouble(value)); return Count - 1; }
+        public new int Add(double value) { base.Add(value); return Count - 1; }
     }
     public class NEmptyDataPoints { public EmptyDataPointsValueMode ValueMode { get; set; } }
-    public class NDataSeriesString : List<string> { }
-    public class NDataSeriesObject : List<object> { }
+    public class NDataSeriesString : List<string> { public new int Add(string value) { base.Add(value); return Count - 1; } }
+    public class NDataSeriesObject : List<object> { public new int Add(object value) { base.Add(value); return Count - 1; } }
 
     public class NDataLabelStyle
     {
