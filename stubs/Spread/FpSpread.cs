@@ -370,7 +370,8 @@ namespace FarPoint.Win.Spread
             s.SetColumnWidth(col, resizeWidth);
             var changing = new ColumnWidthChangingEventArgs(view, list, (int)width); ColumnWidthChanging?.Invoke(this, changing);
             if (changing.Cancel) return;
-            s.SetColumnWidth(col, changing.Width);
+            var resize = new ColumnResizeUndoAction(s, col, 1, changing.Width);
+            if (AllowUndo) UndoManager.PerformUndoAction(resize); else resize.PerformUndoAction(view);
             ColumnWidthChanged?.Invoke(this, new ColumnWidthChangedEventArgs(view, list));
         }
 
@@ -389,7 +390,11 @@ namespace FarPoint.Win.Spread
         protected override void OnMouseWheel(MouseEventArgs e)
         {
             base.OnMouseWheel(e);
-            if ((ModifierKeys & Keys.Control) != 0 && AllowUserZoom) ZoomFactor += e.Delta > 0 ? 0.1f : -0.1f;
+            if ((ModifierKeys & Keys.Control) != 0 && AllowUserZoom)
+            {
+                var zoomTo = new ZoomUndoAction(this, ZoomFactor + (e.Delta > 0 ? 0.1f : -0.1f));
+                if (AllowUndo) UndoManager.PerformUndoAction(zoomTo); else zoomTo.PerformUndoAction(view);
+            }
             else { TopRow = Math.Max(0, TopRow - Math.Sign(e.Delta) * 3); Invalidate(); }
         }
         protected override bool IsInputKey(Keys keyData) => true;
