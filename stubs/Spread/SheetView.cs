@@ -123,7 +123,6 @@ namespace FarPoint.Win.Spread
         public bool AutoUpdateNotes { get; set; }
         public bool Visible { get; set; } = true;
         public object Tag { get; set; }
-        public FpSpread FpSpread => owner;
         public bool IsActive => owner != null && owner.ActiveSheet == this;
 
         public int RowCount { get => rowCount; set { rowCount = Math.Max(0, value); Clamp(); owner?.Invalidate(); } }
