@@ -133,9 +133,7 @@ namespace FarPoint.Win
     public class FpButton : Control
     {
         public Image Picture { get; set; }
-        public ButtonTextAlign ButtonTextAlign { get; set; }
-        public ContentAlignment TextAlign { get; set; } = ContentAlignment.MiddleCenter;
-        public FocusRectangle FocusRectangle { get; set; }
+        public ButtonTextAlign TextAlign { get; set; }
         public bool WordWrap { get; set; }
         protected override void OnPaint(PaintEventArgs e)
         {
