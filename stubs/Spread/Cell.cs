@@ -27,7 +27,11 @@ namespace FarPoint.Win.Spread
             get => Data?.Value;
             set { if (store == sheet.store) for (int r = Row; r <= Row2; r++) for (int c = Column; c <= Column2; c++) sheet.Set(r, c, value); else Each(d => d.Value = value); }
         }
-        public string Text { get => SheetView.FormatText(Data?.Value); set => Value = store == sheet.store ? SheetView.ParseText(value) : value; }
+        public string Text
+        {
+            get => store == sheet.store ? sheet.GetText(Row, Column) : SheetView.FormatText(Data?.Value);
+            set { if (store == sheet.store) { for (int r = Row; r <= Row2; r++) for (int c = Column; c <= Column2; c++) sheet.SetText(r, c, value); } else Value = value; }
+        }
         public string Formula { get => Data?.Formula ?? ""; set => Each(d => d.Formula = value); }
         public string Note { get => Data?.Note; set => Each(d => d.Note = value); }
         public object Tag { get => Data?.Tag; set => Each(d => d.Tag = value); }
@@ -35,7 +39,6 @@ namespace FarPoint.Win.Spread
         public Color BackColor { get => Data?.BackColor ?? Color.Empty; set => Each(d => d.BackColor = value); }
         public Color ForeColor { get => Data?.ForeColor ?? Color.Empty; set => Each(d => d.ForeColor = value); }
         public bool Locked { get => Data?.Locked ?? false; set => Each(d => d.Locked = value); }
-        public bool CanFocus { get => Data?.CanFocus ?? true; set => Each(d => d.CanFocus = value); }
         public CellHorizontalAlignment HorizontalAlignment { get => Data?.HAlign ?? CellHorizontalAlignment.General; set => Each(d => d.HAlign = value); }
         public CellVerticalAlignment VerticalAlignment { get => Data?.VAlign ?? CellVerticalAlignment.General; set => Each(d => d.VAlign = value); }
         public CellType.ICellType CellType { get => Data?.CellType; set => Each(d => d.CellType = value); }
@@ -45,8 +48,6 @@ namespace FarPoint.Win.Spread
         public int ColumnSpan { get => Data?.ColumnSpan ?? 1; set => store.GetOrAdd(Row, Column).ColumnSpan = value; }
         public int RowSpan { get => Data?.RowSpan ?? 1; set => store.GetOrAdd(Row, Column).RowSpan = value; }
         public void ResetBackColor() => Each(d => d.BackColor = null);
-        public void ResetForeColor() => Each(d => d.ForeColor = null);
-        public void ResetFont() => Each(d => d.Font = null);
     }
 
     /// <summary>sheet.Cells(row, column) and sheet.Cells(row, column, row2, column2).</summary>
@@ -85,7 +86,6 @@ namespace FarPoint.Win.Spread
         public Color BackColor { get => G?.BackColor ?? Color.Empty; set => Each(d => d.BackColor = value); }
         public Color ForeColor { get => G?.ForeColor ?? Color.Empty; set => Each(d => d.ForeColor = value); }
         public void ResetBackColor() => Each(d => d.BackColor = null);
-        public void ResetForeColor() => Each(d => d.ForeColor = null);
         public CellHorizontalAlignment HorizontalAlignment { get => G?.HAlign ?? CellHorizontalAlignment.General; set => Each(d => d.HAlign = value); }
         public CellVerticalAlignment VerticalAlignment { get => G?.VAlign ?? CellVerticalAlignment.General; set => Each(d => d.VAlign = value); }
         public CellType.ICellType CellType { get => G?.CellType; set => Each(d => d.CellType = value); }
@@ -120,7 +120,6 @@ namespace FarPoint.Win.Spread
         public Color BackColor { get => G?.BackColor ?? Color.Empty; set => Each(d => d.BackColor = value); }
         public Color ForeColor { get => G?.ForeColor ?? Color.Empty; set => Each(d => d.ForeColor = value); }
         public void ResetBackColor() => Each(d => d.BackColor = null);
-        public void ResetForeColor() => Each(d => d.ForeColor = null);
         public CellHorizontalAlignment HorizontalAlignment { get => G?.HAlign ?? CellHorizontalAlignment.General; set => Each(d => d.HAlign = value); }
         public CellVerticalAlignment VerticalAlignment { get => G?.VAlign ?? CellVerticalAlignment.General; set => Each(d => d.VAlign = value); }
         public CellType.ICellType CellType { get => G?.CellType; set => Each(d => d.CellType = value); }
@@ -128,8 +127,6 @@ namespace FarPoint.Win.Spread
         public object Renderer { get => G?.Renderer; set => Each(d => d.Renderer = value); }
         public object Tag { get => G?.Tag; set => Each(d => d.Tag = value); }
         public void Remove() => sheet.RemoveColumns(Index, Index2 - Index + 1);
-        public bool AllowAutoSort { get => G?.Sortable ?? false; set => Each(d => d.Sortable = value); }
-        public float GetPreferredWidth() => sheet.GetPreferredColumnWidth(Index);
     }
 
     public class Rows
