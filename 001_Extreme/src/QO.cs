@@ -1,0 +1,13 @@
+namespace Extreme
+{
+    /// <summary>
+    /// A vector that keeps only some of its entries: gives its stored indexes and values.
+    /// </summary>
+    internal interface QO<A>
+    {
+        /// <summary>
+        /// The stored entries, sharing the vector's arrays.
+        /// </summary>
+        SU<A> FE();
+    }
+}
