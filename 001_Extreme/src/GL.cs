@@ -206,7 +206,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
     /// cores.
     /// </summary>
     [Serializable()]
-    public abstract class LinearOperator<T> : HL
+    public abstract partial class LinearOperator<T> : HasDimensions
     {
         private int rowCount;
         private int columnCount;
@@ -421,7 +421,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (result.Index == null) {
                 var matrix = left as Matrix<T>;
                 if (matrix != null) {
-                    result.vx = result.vx.DB(OH.dmo(transpose) ?
+                    result.vx = result.vx.DB(transpose.IsTransposed() ?
                         matrix.ColumnIndex : matrix.RowIndex);
                 }
             }
@@ -488,7 +488,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // A transposed solve needs the right-hand side to have as many columns as this
             // operator, a plain solve as many rows. Result, if given, must match the right-hand
             // side in both dimensions.
-            if (OH.dmo(operation)) {
+            if (operation.IsTransposed()) {
                 AG(rightHandSide, "rightHandSide");
             } else {
                 ZF(rightHandSide, "rightHandSide");
@@ -519,7 +519,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (rightMetaData.get_Z() == null) {
                 var asMatrix = this as Matrix<T>;
                 if (asMatrix != null) {
-                    rightMetaData = rightMetaData.EB(OH.dmo(operation) ?
+                    rightMetaData = rightMetaData.EB(operation.IsTransposed() ?
                         asMatrix.ColumnIndex : asMatrix.RowIndex);
                 }
             }

@@ -30,7 +30,7 @@ namespace Extreme
         }
     }
 
-    internal static class ThrowHelper
+    internal static partial class ThrowHelper
     {
         public static void ThrowArgumentOutOfRange(string paramName)
         {

@@ -130,6 +130,15 @@ namespace Extreme.Mathematics
             return new ArrayAttributes(result);
         }
 
+        /// <summary>
+        /// Returns the attributes of the object seen through the operation: those of the
+        /// transpose when the operation transposes, these otherwise.
+        /// </summary>
+        public ArrayAttributes Transpose(TransposeOperation operation)
+        {
+            return (operation & TransposeOperation.Transpose) != 0 ? Transpose() : this;
+        }
+
         private static Bits TriangleBits(MatrixTriangle triangle)
         {
             switch (triangle)

@@ -56,13 +56,13 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             get
             {
                 // Index must lie in [0, ColumnCount).
-                ExceptionUtil.ThrowIfOutsideLimits(index, 0, matrix.ColumnCount, "index");
+                ArgumentCheck.InRange(index, 0, matrix.ColumnCount, "index");
                 return matrix.GetColumn(index);
             }
             set
             {
-                ExceptionUtil.ThrowIfOutsideLimits(index, 0, matrix.ColumnCount, "index");
-                ExceptionUtil.CheckNotNull(value, "value");
+                ArgumentCheck.InRange(index, 0, matrix.ColumnCount, "index");
+                ArgumentCheck.NotNull(value, "value");
                 // Copies the values into the existing column; the matrix keeps its own storage.
                 value.CopyTo(matrix.GetColumn(index));
             }
@@ -87,7 +87,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         {
             // Copied to a local because a lambda inside a struct cannot capture this.
             Matrix<T> source = matrix;
-            return ArrayUtil.Create<Vector<T>>(Count, i => source.GetColumn(i));
+            return DV.O<Vector<T>>(Count, i => source.GetColumn(i));
         }
 
         #endregion

@@ -125,7 +125,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             TransposeOperation transposeOperation
         ) :
                 base(1 + (endRow - startRow) / rowStride, 1 + (endColumn - startColumn) / columnStride,
-                    matrix.YF.O(transposeOperation))
+                    matrix.Attributes.Transpose(transposeOperation))
         {
             // The view keeps a reference, not a copy, so writes through the view change the base
             // matrix and the other way round.
@@ -164,7 +164,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             TransposeOperation transposeOperation, bool swapDimensions
         ) :
                 base(1 + (endRow - startRow) / rowStride, 1 + (endColumn - startColumn) / columnStride,
-                    matrix.YF.O(transposeOperation))
+                    matrix.Attributes.Transpose(transposeOperation))
         {
             this.matrix = matrix;
 
@@ -356,7 +356,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 int baseColumnIndex = 0;
                 foreach (Vector<T> baseColumn in matrix.Columns)
                 {
-                    foreach (IndexValuePair<T> element in baseColumn.NonzeroElements)
+                    foreach (IndexValuePair<T> element in baseColumn.NonzeroComponents)
                     {
                         // Offsets are measured in base coordinates, before any swap for
                         // transposition.

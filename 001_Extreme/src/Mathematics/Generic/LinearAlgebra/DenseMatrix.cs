@@ -1,0 +1,188 @@
+using System;
+using System.Runtime.Serialization;
+using Extreme.Collections;
+using Extreme.Mathematics.LinearAlgebra;
+
+namespace Extreme.Mathematics.Generic.LinearAlgebra
+{
+    /// <summary>
+    /// A matrix that stores all its elements in an array. In column-major order element (i, j)
+    /// is Storage.Values[Storage.Offset + i + j * Storage.LeadingDimension]; in row-major order
+    /// the storage holds the transpose, so rows and columns change places in that formula.
+    /// </summary>
+    [Serializable]
+    public class DenseMatrix<T> : Matrix<T>, ISerializable
+    {
+        private Array2D<T> storage;
+        private MatrixElementOrder elementOrder;
+
+        /// <summary>
+        /// A matrix of zeros in column-major order.
+        /// </summary>
+        public DenseMatrix(int rowCount, int columnCount)
+            : this(rowCount, columnCount, MatrixElementOrder.ColumnMajor)
+        {
+        }
+
+        /// <summary>
+        /// A matrix of zeros with the elements in the given order.
+        /// </summary>
+        public DenseMatrix(int rowCount, int columnCount, MatrixElementOrder elementOrder)
+            : base(rowCount, columnCount, ArrayAttributes.Default | ArrayAttributes.Full)
+        {
+            this.elementOrder = elementOrder;
+            int rows = elementOrder == MatrixElementOrder.RowMajor ? columnCount : rowCount;
+            int columns = elementOrder == MatrixElementOrder.RowMajor ? rowCount : columnCount;
+            this.storage = new Array2D<T>(rows, columns);
+        }
+
+        /// <summary>
+        /// A matrix that uses <paramref name="storage"/> for its elements: changes to the array
+        /// are seen by the matrix and the other way round.
+        /// </summary>
+        public DenseMatrix(int rowCount, int columnCount, Array2D<T> storage, MatrixElementOrder elementOrder)
+            : base(rowCount, columnCount, ArrayAttributes.Full)
+        {
+            if (storage.Values == null && rowCount * columnCount > 0)
+                throw new ArgumentNullException("storage");
+            int rows = elementOrder == MatrixElementOrder.RowMajor ? columnCount : rowCount;
+            int columns = elementOrder == MatrixElementOrder.RowMajor ? rowCount : columnCount;
+            if (rows * columns > 0)
+            {
+                if (storage.LeadingDimension < rows)
+                    throw new ArgumentOutOfRangeException("storage");
+                if (storage.Offset < 0 || storage.Offset + (rows - 1) + (columns - 1) * storage.LeadingDimension >= storage.Values.Length)
+                    throw new ArgumentOutOfRangeException("storage");
+            }
+            this.storage = storage;
+            this.elementOrder = elementOrder;
+        }
+
+        private DenseMatrix(SerializationInfo info, StreamingContext context)
+            : base(info, context)
+        {
+            var values = (T[])info.GetValue("values", typeof(T[]));
+            if (values.Length < RowCount * ColumnCount)
+                throw new SerializationException();
+            this.storage = new Array2D<T>(values, 0, Math.Max(1, RowCount));
+            this.elementOrder = MatrixElementOrder.ColumnMajor;
+        }
+
+        /// <summary>
+        /// The identity matrix of the given size.
+        /// </summary>
+        public static DenseMatrix<T> GetIdentity(int dimension)
+        {
+            var result = new DenseMatrix<T>(dimension, dimension);
+            for (int i = 0; i < dimension; i++)
+                result.storage[i, i] = Operations<T>.One;
+            return result;
+        }
+
+        /// <summary>
+        /// The array that holds the elements; see the class remarks for the layout.
+        /// </summary>
+        public Array2D<T> Storage
+        {
+            get { return storage; }
+        }
+
+        public override MatrixElementOrder ElementOrder
+        {
+            get { return elementOrder; }
+        }
+
+        /// <summary>
+        /// The position in Storage.Values of element (row, column).
+        /// </summary>
+        private int GetIndex(int row, int column)
+        {
+            return elementOrder == MatrixElementOrder.RowMajor
+                ? storage.Offset + column + row * storage.LeadingDimension
+                : storage.Offset + row + column * storage.LeadingDimension;
+        }
+
+        public override T GetValue(int row, int column)
+        {
+            return storage.Values[GetIndex(row, column)];
+        }
+
+        public override void SetValue(T value, int row, int column)
+        {
+            storage.Values[GetIndex(row, column)] = value;
+        }
+
+        public override bool IsElementWritable(int row, int column)
+        {
+            return !Attributes.IsReadOnly;
+        }
+
+        /// <summary>
+        /// Makes the matrix the only user of its storage: the elements are copied to a new
+        /// column-major array of exactly RowCount by ColumnCount elements.
+        /// </summary>
+        public override void CloneData()
+        {
+            var copy = new Array2D<T>(RowCount, ColumnCount);
+            for (int j = 0; j < ColumnCount; j++)
+                for (int i = 0; i < RowCount; i++)
+                    copy[i, j] = GetValue(i, j);
+            storage = copy;
+            elementOrder = MatrixElementOrder.ColumnMajor;
+            Attributes = Attributes | ArrayAttributes.Default;
+        }
+
+        /// <summary>
+        /// A view of a column, or part of it, that shares the storage.
+        /// </summary>
+        public override Vector<T> GetColumn(int column, int startRow, int endRow, int rowStride, Intent intent)
+        {
+            ZF(column);
+            if (intent == Intent.Copy)
+                return base.GetColumn(column, startRow, endRow, rowStride, intent);
+            int step = elementOrder == MatrixElementOrder.RowMajor ? storage.LeadingDimension : 1;
+            return Vector<T>.Create(1 + (endRow - startRow) / rowStride, storage.Values,
+                GetIndex(startRow, column), step * rowStride);
+        }
+
+        /// <summary>
+        /// A view of a row, or part of it, that shares the storage.
+        /// </summary>
+        public override Vector<T> GetRow(int row, int startColumn, int endColumn, int columnStride, Intent intent)
+        {
+            YF(row);
+            if (intent == Intent.Copy)
+                return base.GetRow(row, startColumn, endColumn, columnStride, intent);
+            int step = elementOrder == MatrixElementOrder.RowMajor ? 1 : storage.LeadingDimension;
+            return Vector<T>.Create(1 + (endColumn - startColumn) / columnStride, storage.Values,
+                GetIndex(row, startColumn), step * columnStride);
+        }
+
+        /// <summary>
+        /// The transpose, sharing the storage: a column-major matrix becomes a row-major one of
+        /// the other shape, and the other way round.
+        /// </summary>
+        public override Matrix<T> Transpose()
+        {
+            var order = elementOrder == MatrixElementOrder.RowMajor ? MatrixElementOrder.ColumnMajor : MatrixElementOrder.RowMajor;
+            return new DenseMatrix<T>(ColumnCount, RowCount, storage, order);
+        }
+
+        public override Matrix<T> MultiplyInPlace(T factor)
+        {
+            for (int j = 0; j < ColumnCount; j++)
+                for (int i = 0; i < RowCount; i++)
+                {
+                    int k = GetIndex(i, j);
+                    storage.Values[k] = Operations<T>.Multiply(factor, storage.Values[k]);
+                }
+            return this;
+        }
+
+        public override void GetObjectData(SerializationInfo info, StreamingContext context)
+        {
+            base.GetObjectData(info, context);
+            info.AddValue("values", ToArray(MatrixElementOrder.ColumnMajor));
+        }
+    }
+}

@@ -1,0 +1,949 @@
+using System;
+using System.Collections.Generic;
+using System.Runtime.Serialization;
+using Extreme.Collections;
+using Extreme.Mathematics.Generic.LinearAlgebra;
+using Extreme.Mathematics.LinearAlgebra;
+
+namespace Extreme.Mathematics.Generic.LinearAlgebra
+{
+    partial class LinearOperator<T>
+    {
+        /// <summary>
+        /// Which operand of an operation the shape of the result follows.
+        /// </summary>
+        internal enum ResultKind
+        {
+            SameAsFirst,
+        }
+    }
+}
+
+namespace Extreme.Mathematics.Generic
+{
+    /// <summary>
+    /// The members of <see cref="Matrix{T}"/> that create matrices, give views of their rows,
+    /// columns and parts, and that the kinds of matrices override.
+    /// </summary>
+    public abstract partial class Matrix<T>
+    {
+        private ArrayAttributes attributes;
+
+        protected Matrix(int rowCount, int columnCount, ArrayAttributes attributes)
+            : base(rowCount, columnCount)
+        {
+            this.attributes = attributes;
+        }
+
+        protected Matrix(SerializationInfo info, StreamingContext context)
+            : base(info, context)
+        {
+            RowCount = info.GetInt32("rowCount");
+            ColumnCount = info.GetInt32("columnCount");
+            attributes = ArrayAttributes.Default;
+        }
+
+        #region Creation
+
+        /// <summary>
+        /// Creates a dense matrix of zeros.
+        /// </summary>
+        public static DenseMatrix<T> Create(int rowCount, int columnCount)
+        {
+            return new DenseMatrix<T>(rowCount, columnCount);
+        }
+
+        /// <summary>
+        /// Creates a dense matrix whose elements all have the given value.
+        /// </summary>
+        public static DenseMatrix<T> Create(int rowCount, int columnCount, T value)
+        {
+            var result = new DenseMatrix<T>(rowCount, columnCount);
+            var values = result.Storage.Values;
+            for (int i = 0; i < values.Length; i++)
+                values[i] = value;
+            return result;
+        }
+
+        /// <summary>
+        /// Creates a dense matrix that uses <paramref name="storage"/> for its elements.
+        /// </summary>
+        public static DenseMatrix<T> Create(int rowCount, int columnCount, Array2D<T> storage, MatrixElementOrder elementOrder)
+        {
+            return new DenseMatrix<T>(rowCount, columnCount, storage, elementOrder);
+        }
+
+        /// <summary>
+        /// Creates a dense matrix from an array in the given order; with
+        /// <paramref name="reuseValues"/> the array itself is the storage.
+        /// </summary>
+        public static DenseMatrix<T> Create(int rowCount, int columnCount, T[] values, MatrixElementOrder elementOrder, bool reuseValues)
+        {
+            if (values == null)
+                throw new ArgumentNullException("values");
+            if (values.Length < rowCount * columnCount)
+                throw new DimensionMismatchException();
+            if (!reuseValues)
+                values = (T[])values.Clone();
+            int leadingDimension = elementOrder == MatrixElementOrder.RowMajor ? columnCount : rowCount;
+            return new DenseMatrix<T>(rowCount, columnCount, new Array2D<T>(values, 0, Math.Max(1, leadingDimension)), elementOrder);
+        }
+
+        public static DenseMatrix<T> Create(int rowCount, int columnCount, T[] values, MatrixElementOrder elementOrder)
+        {
+            return Create(rowCount, columnCount, values, elementOrder, false);
+        }
+
+        /// <summary>
+        /// Creates a dense matrix from a two-dimensional array.
+        /// </summary>
+        public static DenseMatrix<T> Create(T[,] values)
+        {
+            if (values == null)
+                throw new ArgumentNullException("values");
+            int rowCount = values.GetLength(0);
+            int columnCount = values.GetLength(1);
+            var result = new DenseMatrix<T>(rowCount, columnCount);
+            for (int i = 0; i < rowCount; i++)
+                for (int j = 0; j < columnCount; j++)
+                    result.SetValue(values[i, j], i, j);
+            return result;
+        }
+
+        /// <summary>
+        /// Creates a dense matrix whose columns are the given vectors.
+        /// </summary>
+        public static DenseMatrix<T> Create(params Vector<T>[] columns)
+        {
+            if (columns == null)
+                throw new ArgumentNullException("columns");
+            int rowCount = columns.Length == 0 ? 0 : columns[0].Length;
+            var result = new DenseMatrix<T>(rowCount, columns.Length);
+            for (int j = 0; j < columns.Length; j++)
+            {
+                if (columns[j].Length != rowCount)
+                    ThrowHelper.ThrowDimensionMismatch("columns");
+                columns[j].CopyTo(result.GetColumn(j));
+            }
+            return result;
+        }
+
+        /// <summary>
+        /// Creates a sparse matrix with no nonzero elements.
+        /// </summary>
+        public static SparseCompressedColumnMatrix<T> CreateSparse(int rowCount, int columnCount)
+        {
+            return new SparseCompressedColumnMatrix<T>(rowCount, columnCount);
+        }
+
+        /// <summary>
+        /// Creates a sparse matrix with room for the given number of nonzero elements.
+        /// </summary>
+        public static SparseCompressedColumnMatrix<T> CreateSparse(int rowCount, int columnCount, int nonzeroCount)
+        {
+            return new SparseCompressedColumnMatrix<T>(rowCount, columnCount, nonzeroCount);
+        }
+
+        /// <summary>
+        /// Creates a sparse matrix with element (rowIndexes[k], columnIndexes[k]) equal to
+        /// values[k].
+        /// </summary>
+        public static SparseCompressedColumnMatrix<T> CreateSparse(int rowCount, int columnCount, int[] rowIndexes, int[] columnIndexes, T[] values)
+        {
+            return new SparseCompressedColumnMatrix<T>(rowCount, columnCount, rowIndexes, columnIndexes, values);
+        }
+
+        /// <summary>
+        /// Creates a square diagonal matrix with the given diagonal.
+        /// </summary>
+        public static DiagonalMatrix<T> CreateDiagonal(Vector<T> diagonal)
+        {
+            return new DiagonalMatrix<T>(diagonal);
+        }
+
+        public static DiagonalMatrix<T> CreateDiagonal(int rowCount, int columnCount, Vector<T> diagonal)
+        {
+            return new DiagonalMatrix<T>(rowCount, columnCount, diagonal);
+        }
+
+        /// <summary>
+        /// The identity matrix of the given size, stored as a diagonal matrix.
+        /// </summary>
+        public static DiagonalMatrix<T> CreateIdentity(int dimension)
+        {
+            return new DiagonalMatrix<T>(Vector<T>.CreateConstant(dimension, Operations<T>.One).ToDenseVector());
+        }
+
+        /// <summary>
+        /// The identity matrix of the given size, stored as a dense matrix.
+        /// </summary>
+        public static DenseMatrix<T> GetIdentity(int dimension)
+        {
+            return DenseMatrix<T>.GetIdentity(dimension);
+        }
+
+        /// <summary>
+        /// Creates a symmetric matrix of zeros.
+        /// </summary>
+        public static SymmetricMatrix<T> CreateSymmetric(int dimension)
+        {
+            return new SymmetricMatrix<T>(dimension);
+        }
+
+        /// <summary>
+        /// Creates a symmetric matrix from the triangle of a column-major array.
+        /// </summary>
+        public static SymmetricMatrix<T> CreateSymmetric(int dimension, T[] values, MatrixTriangle storedTriangle, bool reuseValues)
+        {
+            return new SymmetricMatrix<T>(dimension, values, storedTriangle, reuseValues);
+        }
+
+        /// <summary>
+        /// Creates a band matrix of zeros with the given numbers of diagonals below and above the
+        /// main diagonal.
+        /// </summary>
+        public static BandMatrix<T> CreateBanded(int rowCount, int columnCount, int lowerBandwidth, int upperBandwidth)
+        {
+            return new BandMatrix<T>(rowCount, columnCount, lowerBandwidth, upperBandwidth);
+        }
+
+        #endregion
+
+        #region Properties
+
+        /// <summary>
+        /// The storage and access attributes of the matrix.
+        /// </summary>
+        public ArrayAttributes Attributes
+        {
+            get { return attributes; }
+            internal set { attributes = value; }
+        }
+
+        /// <summary>
+        /// The order in which the elements are stored.
+        /// </summary>
+        public virtual MatrixElementOrder ElementOrder
+        {
+            get { return MatrixElementOrder.ColumnMajor; }
+        }
+
+        /// <summary>
+        /// Gets whether the matrix stores only some of its elements.
+        /// </summary>
+        public virtual bool IsSparse
+        {
+            get { return false; }
+        }
+
+        /// <summary>
+        /// Which operand computes a binary operation: the one with the higher precedence, so a
+        /// structured matrix can use its structure. Dense storage has the lowest.
+        /// </summary>
+        internal virtual int Precedence
+        {
+            get { return IsSparse ? 2 : 1; }
+        }
+
+        /// <summary>
+        /// The elements that may be nonzero, with their positions, column by column.
+        /// </summary>
+        public virtual IEnumerable<RowColumnValueTriplet<T>> NonzeroComponents
+        {
+            get
+            {
+                for (int j = 0; j < ColumnCount; j++)
+                    for (int i = 0; i < RowCount; i++)
+                    {
+                        T value = GetValue(i, j);
+                        if (!Operations<T>.IsZero(value))
+                            yield return new RowColumnValueTriplet<T>(i, j, value);
+                    }
+            }
+        }
+
+        public T this[int row, int column]
+        {
+            get
+            {
+                YF(row);
+                ZF(column);
+                return GetValue(row, column);
+            }
+            set
+            {
+                YF(row);
+                ZF(column);
+                SetValue(value, row, column);
+            }
+        }
+
+        /// <summary>
+        /// The columns of the matrix as vectors that share its elements.
+        /// </summary>
+        public ColumnCollection<T> Columns
+        {
+            get { return new ColumnCollection<T>(this); }
+        }
+
+        /// <summary>
+        /// The rows of the matrix as vectors that share its elements.
+        /// </summary>
+        public RowCollection<T> Rows
+        {
+            get { return new RowCollection<T>(this); }
+        }
+
+        #endregion
+
+        #region Writability
+
+        public virtual bool IsElementWritable(int row, int column)
+        {
+            return !attributes.IsReadOnly;
+        }
+
+        public bool TryEnsureWritable(int row, int column)
+        {
+            return IsElementWritable(row, column);
+        }
+
+        /// <summary>
+        /// Tries to make the elements in rows <paramref name="startRow"/> up to but not including
+        /// <paramref name="endRow"/>, and the same columns, writable.
+        /// </summary>
+        public virtual bool TryEnsureWritable(int startRow, int endRow, int startColumn, int endColumn)
+        {
+            for (int j = startColumn; j < endColumn; j++)
+                for (int i = startRow; i < endRow; i++)
+                    if (!IsElementWritable(i, j))
+                        return false;
+            return true;
+        }
+
+        /// <summary>
+        /// Throws when the elements cannot be made writable.
+        /// </summary>
+        public void EnsureWritable()
+        {
+            if (!TryEnsureWritable(0, RowCount, 0, ColumnCount))
+                throw new ComponentReadOnlyException();
+        }
+
+        /// <summary>
+        /// Gets whether the element is missing (NaN for floating-point types).
+        /// </summary>
+        public bool IsMissing(int row, int column)
+        {
+            return Operations<T>.IsNaN(GetValue(row, column));
+        }
+
+        public virtual bool IsSymmetrical
+        {
+            get
+            {
+                if (RowCount != ColumnCount)
+                    return false;
+                for (int j = 0; j < ColumnCount; j++)
+                    for (int i = j + 1; i < RowCount; i++)
+                        if (Operations<T>.NotEqualTo(GetValue(i, j), GetValue(j, i)))
+                            return false;
+                return true;
+            }
+        }
+
+        /// <summary>
+        /// Gets whether the matrix equals its conjugate transpose.
+        /// </summary>
+        public virtual bool IsHermitian
+        {
+            get
+            {
+                if (RowCount != ColumnCount)
+                    return false;
+                for (int j = 0; j < ColumnCount; j++)
+                    for (int i = j; i < RowCount; i++)
+                        if (Operations<T>.NotEqualTo(GetValue(i, j), Operations<T>.Conjugate(GetValue(j, i))))
+                            return false;
+                return true;
+            }
+        }
+
+        /// <summary>
+        /// Gets whether all elements above the diagonal are zero.
+        /// </summary>
+        public virtual bool IsLowerTriangular
+        {
+            get
+            {
+                for (int j = 1; j < ColumnCount; j++)
+                    for (int i = 0; i < Math.Min(j, RowCount); i++)
+                        if (!Operations<T>.IsZero(GetValue(i, j)))
+                            return false;
+                return true;
+            }
+        }
+
+        /// <summary>
+        /// Gets whether all elements below the diagonal are zero.
+        /// </summary>
+        public virtual bool IsUpperTriangular
+        {
+            get
+            {
+                for (int j = 0; j < ColumnCount; j++)
+                    for (int i = j + 1; i < RowCount; i++)
+                        if (!Operations<T>.IsZero(GetValue(i, j)))
+                            return false;
+                return true;
+            }
+        }
+
+        /// <summary>
+        /// Gives the matrix storage of its own. A matrix that keeps no storage (a view) reads
+        /// through to its source.
+        /// </summary>
+        public virtual void CloneData()
+        {
+        }
+
+        #endregion
+
+        #region Rows, columns and parts
+
+        public Vector<T> GetColumn(int column)
+        {
+            return GetColumn(column, 0, RowCount - 1, 1, Intent.Writable);
+        }
+
+        public Vector<T> GetColumn(int column, Intent intent)
+        {
+            return GetColumn(column, 0, RowCount - 1, 1, intent);
+        }
+
+        public Vector<T> GetColumn(int column, int startRow, int endRow)
+        {
+            return GetColumn(column, startRow, endRow, 1, Intent.Writable);
+        }
+
+        public Vector<T> GetColumn(int column, int startRow, int endRow, int rowStride)
+        {
+            return GetColumn(column, startRow, endRow, rowStride, Intent.Writable);
+        }
+
+        /// <summary>
+        /// The elements of a column from <paramref name="startRow"/> to
+        /// <paramref name="endRow"/> (inclusive), every <paramref name="rowStride"/>th one. The
+        /// vector shares the elements unless the intent asks for a copy.
+        /// </summary>
+        public virtual Vector<T> GetColumn(int column, int startRow, int endRow, int rowStride, Intent intent)
+        {
+            ZF(column);
+            CheckRange(startRow, endRow, rowStride, RowCount, "startRow", "endRow");
+            if (intent == Intent.Copy)
+            {
+                var copy = Vector<T>.Create(1 + (endRow - startRow) / rowStride);
+                for (int k = 0; k < copy.Length; k++)
+                    copy.SetValue(GetValue(startRow + k * rowStride, column), k);
+                return copy;
+            }
+            return new ColumnView(this, column, startRow, endRow, rowStride, intent);
+        }
+
+        public Vector<T> GetRow(int row)
+        {
+            return GetRow(row, 0, ColumnCount - 1, 1, Intent.Writable);
+        }
+
+        public Vector<T> GetRow(int row, Intent intent)
+        {
+            return GetRow(row, 0, ColumnCount - 1, 1, intent);
+        }
+
+        public Vector<T> GetRow(int row, int startColumn, int endColumn)
+        {
+            return GetRow(row, startColumn, endColumn, 1, Intent.Writable);
+        }
+
+        public Vector<T> GetRow(int row, int startColumn, int endColumn, int columnStride)
+        {
+            return GetRow(row, startColumn, endColumn, columnStride, Intent.Writable);
+        }
+
+        public virtual Vector<T> GetRow(int row, int startColumn, int endColumn, int columnStride, Intent intent)
+        {
+            YF(row);
+            CheckRange(startColumn, endColumn, columnStride, ColumnCount, "startColumn", "endColumn");
+            if (intent == Intent.Copy)
+            {
+                var copy = Vector<T>.Create(1 + (endColumn - startColumn) / columnStride);
+                for (int k = 0; k < copy.Length; k++)
+                    copy.SetValue(GetValue(row, startColumn + k * columnStride), k);
+                return copy;
+            }
+            return new RowView(this, row, startColumn, endColumn, columnStride, intent);
+        }
+
+        private static void CheckRange(int start, int end, int stride, int count, string startName, string endName)
+        {
+            if (stride <= 0)
+                throw new ArgumentOutOfRangeException("stride");
+            if (start < 0 || start > count)
+                throw new ArgumentOutOfRangeException(startName);
+            if (end < start - 1 || end >= count)
+                throw new ArgumentOutOfRangeException(endName);
+        }
+
+        internal IEnumerator<Vector<T>> GetRowEnumerator(Intent intent)
+        {
+            for (int i = 0; i < RowCount; i++)
+                yield return GetRow(i, intent);
+        }
+
+        internal IEnumerator<Vector<T>> GetColumnEnumerator(Intent intent)
+        {
+            for (int j = 0; j < ColumnCount; j++)
+                yield return GetColumn(j, intent);
+        }
+
+        public Vector<T> GetDiagonal()
+        {
+            return GetDiagonal(0, Intent.Writable);
+        }
+
+        public Vector<T> GetDiagonal(int index)
+        {
+            return GetDiagonal(index, Intent.Writable);
+        }
+
+        /// <summary>
+        /// A diagonal of the matrix: above the main diagonal for a positive
+        /// <paramref name="index"/>, below it for a negative one.
+        /// </summary>
+        public virtual Vector<T> GetDiagonal(int index, Intent intent)
+        {
+            if (index <= -RowCount && RowCount > 0 || index >= ColumnCount && ColumnCount > 0)
+                throw new ArgumentOutOfRangeException("index");
+            int length = index >= 0 ? Math.Min(RowCount, ColumnCount - index) : Math.Min(RowCount + index, ColumnCount);
+            Vector<T> diagonal = new DiagonalView { matrix = this, offset = index, Length = length };
+            return intent == Intent.Copy ? diagonal.ToDenseVector() : diagonal;
+        }
+
+        /// <summary>
+        /// The part of the matrix from (startRow, startColumn) to (endRow, endColumn), both
+        /// inclusive, as a view that shares the elements.
+        /// </summary>
+        public Matrix<T> GetSubmatrix(int startRow, int endRow, int startColumn, int endColumn)
+        {
+            return GetSubmatrix(startRow, endRow, 1, startColumn, endColumn, 1, TransposeOperation.None);
+        }
+
+        public Matrix<T> GetSubmatrix(int startRow, int endRow, int rowStride, int startColumn, int endColumn, int columnStride)
+        {
+            return GetSubmatrix(startRow, endRow, rowStride, startColumn, endColumn, columnStride, TransposeOperation.None);
+        }
+
+        /// <summary>
+        /// Every <paramref name="rowStride"/>th row from <paramref name="startRow"/> to
+        /// <paramref name="endRow"/> and every <paramref name="columnStride"/>th column from
+        /// <paramref name="startColumn"/> to <paramref name="endColumn"/>, transformed by
+        /// <paramref name="transposeOperation"/>, as a view.
+        /// </summary>
+        public virtual Matrix<T> GetSubmatrix(int startRow, int endRow, int rowStride,
+            int startColumn, int endColumn, int columnStride, TransposeOperation transposeOperation)
+        {
+            CheckRange(startRow, endRow, rowStride, RowCount, "startRow", "endRow");
+            CheckRange(startColumn, endColumn, columnStride, ColumnCount, "startColumn", "endColumn");
+            return new MatrixView<T>(this, startRow, endRow, rowStride, startColumn, endColumn, columnStride, transposeOperation);
+        }
+
+        /// <summary>
+        /// Returns a matrix with the same elements in the given shape, in column-major order; it
+        /// shares the elements where the storage allows, otherwise it is a copy.
+        /// </summary>
+        public virtual Matrix<T> Reshape(int rowCount, int columnCount)
+        {
+            if (rowCount * columnCount != RowCount * ColumnCount)
+                throw new DimensionMismatchException();
+            return Create(rowCount, columnCount, ToArray(MatrixElementOrder.ColumnMajor), MatrixElementOrder.ColumnMajor, true);
+        }
+
+        #endregion
+
+        #region Copies and conversions
+
+        public Matrix<T> Clone()
+        {
+            return Clone(CloningMethod.Exact);
+        }
+
+        /// <summary>
+        /// Returns a copy of the matrix; the base implementation makes a dense copy.
+        /// </summary>
+        public virtual Matrix<T> Clone(CloningMethod method)
+        {
+            var result = Create(RowCount, ColumnCount);
+            if (method != CloningMethod.ShapeOnly)
+                CopyTo(result, TransposeOperation.None);
+            return result;
+        }
+
+        public Matrix<T> CopyTo(Matrix<T> destination)
+        {
+            if (ReferenceEquals(destination, null))
+                return Clone(CloningMethod.AllElementsWritable);
+            return CopyTo(destination, TransposeOperation.None);
+        }
+
+        /// <summary>
+        /// Copies the elements, transformed by <paramref name="operation"/>, to
+        /// <paramref name="destination"/>.
+        /// </summary>
+        public virtual Matrix<T> CopyTo(Matrix<T> destination, TransposeOperation operation)
+        {
+            if (ReferenceEquals(destination, null))
+                throw new ArgumentNullException("destination");
+            bool transpose = (operation & TransposeOperation.Transpose) != 0;
+            bool conjugate = (operation & TransposeOperation.Conjugate) != 0;
+            if (destination.RowCount != (transpose ? ColumnCount : RowCount) || destination.ColumnCount != (transpose ? RowCount : ColumnCount))
+                throw new DimensionMismatchException();
+            if (ReferenceEquals(destination, this) && operation == TransposeOperation.None)
+                return destination;
+            var source = ReferenceEquals(destination, this) ? Clone() : this;
+            for (int j = 0; j < ColumnCount; j++)
+                for (int i = 0; i < RowCount; i++)
+                {
+                    T value = source.GetValue(i, j);
+                    if (conjugate)
+                        value = Operations<T>.Conjugate(value);
+                    if (transpose)
+                        destination.SetValue(value, j, i);
+                    else
+                        destination.SetValue(value, i, j);
+                }
+            return destination;
+        }
+
+        /// <summary>
+        /// The matrix as a <see cref="DenseMatrix{T}"/>: itself when it is one, otherwise a dense
+        /// copy.
+        /// </summary>
+        public DenseMatrix<T> AsDenseMatrix()
+        {
+            return this as DenseMatrix<T> ?? ToDenseMatrix();
+        }
+
+        /// <summary>
+        /// A dense copy of the matrix.
+        /// </summary>
+        public DenseMatrix<T> ToDenseMatrix()
+        {
+            var result = Create(RowCount, ColumnCount);
+            CopyTo(result, TransposeOperation.None);
+            return result;
+        }
+
+        public T[] ToArray()
+        {
+            return ToArray(MatrixElementOrder.ColumnMajor);
+        }
+
+        /// <summary>
+        /// The elements in a new array, in the given order.
+        /// </summary>
+        public virtual T[] ToArray(MatrixElementOrder elementOrder)
+        {
+            var result = new T[RowCount * ColumnCount];
+            for (int j = 0; j < ColumnCount; j++)
+                for (int i = 0; i < RowCount; i++)
+                    result[elementOrder == MatrixElementOrder.RowMajor ? i * ColumnCount + j : i + j * RowCount] = GetValue(i, j);
+            return result;
+        }
+
+        /// <summary>
+        /// The transpose; the base implementation makes a dense copy.
+        /// </summary>
+        public virtual Matrix<T> Transpose()
+        {
+            var result = Create(ColumnCount, RowCount);
+            return CopyTo(result, TransposeOperation.Transpose);
+        }
+
+        public virtual Matrix<T> ConjugateTranspose()
+        {
+            if (Operations<T>.IsReal)
+                return Transpose();
+            var result = Create(ColumnCount, RowCount);
+            return CopyTo(result, TransposeOperation.ConjugateTranspose);
+        }
+
+        public virtual Matrix<T> Conjugate()
+        {
+            if (Operations<T>.IsReal)
+                return this;
+            var result = Create(RowCount, ColumnCount);
+            return CopyTo(result, TransposeOperation.Conjugate);
+        }
+
+        #endregion
+
+        #region In-place operations
+
+        public virtual Matrix<T> MultiplyInPlace(T factor)
+        {
+            for (int j = 0; j < ColumnCount; j++)
+                for (int i = 0; i < RowCount; i++)
+                    SetValue(Operations<T>.Multiply(factor, GetValue(i, j)), i, j);
+            return this;
+        }
+
+        public Matrix<T> DivideInPlace(T divisor)
+        {
+            return MultiplyInPlace(Operations<T>.Reciprocal(divisor));
+        }
+
+        /// <summary>
+        /// Reorders the rows: row k moves to row permutation[k].
+        /// </summary>
+        public virtual Matrix<T> PermuteRows(Permutation permutation)
+        {
+            if (permutation == null)
+                throw new ArgumentNullException("permutation");
+            foreach (var column in Columns)
+                permutation.Apply((IPermutable)column);
+            return this;
+        }
+
+        /// <summary>
+        /// Reorders the columns: column k moves to column permutation[k].
+        /// </summary>
+        public virtual Matrix<T> PermuteColumns(Permutation permutation)
+        {
+            if (permutation == null)
+                throw new ArgumentNullException("permutation");
+            foreach (var row in Rows)
+                permutation.Apply((IPermutable)row);
+            return this;
+        }
+
+        public virtual Matrix<T> SwapRows(int row1, int row2)
+        {
+            YF(row1, "row1");
+            YF(row2, "row2");
+            for (int j = 0; j < ColumnCount; j++)
+            {
+                T value = GetValue(row1, j);
+                SetValue(GetValue(row2, j), row1, j);
+                SetValue(value, row2, j);
+            }
+            return this;
+        }
+
+        public virtual Matrix<T> SwapColumns(int column1, int column2)
+        {
+            ZF(column1, "column1");
+            ZF(column2, "column2");
+            for (int i = 0; i < RowCount; i++)
+            {
+                T value = GetValue(i, column1);
+                SetValue(GetValue(i, column2), i, column1);
+                SetValue(value, i, column2);
+            }
+            return this;
+        }
+
+        #endregion
+
+        #region Helpers of the element-wise operations
+
+        /// <summary>
+        /// result(i, j) = function(this(i, j)); a new dense matrix when
+        /// <paramref name="result"/> is <c>null</c>.
+        /// </summary>
+        internal Matrix<T> MapInto(Func<T, T> function, Matrix<T> result)
+        {
+            if (ReferenceEquals(result, null))
+                result = Create(RowCount, ColumnCount);
+            else
+                YF("this", result, "result");
+            for (int j = 0; j < ColumnCount; j++)
+                for (int i = 0; i < RowCount; i++)
+                    result.SetValue(function(GetValue(i, j)), i, j);
+            return result;
+        }
+
+        /// <summary>
+        /// result(i, j) = function(matrix(i, j)); a new dense matrix when
+        /// <paramref name="result"/> is <c>null</c>.
+        /// </summary>
+        internal static Matrix<T> MapInto(Func<T, T> function, Matrix<T> matrix, Matrix<T> result)
+        {
+            return matrix.MapInto(function, result);
+        }
+
+        /// <summary>
+        /// result(i, j) = function(first(i, j), second(i, j)).
+        /// </summary>
+        internal static Matrix<T> MapInto(Func<T, T, T> function, Matrix<T> first, Matrix<T> second, Matrix<T> result)
+        {
+            first.YF("first", second, "second");
+            if (ReferenceEquals(result, null))
+                result = Create(first.RowCount, first.ColumnCount);
+            else
+                first.YF("first", result, "result");
+            for (int j = 0; j < first.ColumnCount; j++)
+                for (int i = 0; i < first.RowCount; i++)
+                    result.SetValue(function(first.GetValue(i, j), second.GetValue(i, j)), i, j);
+            return result;
+        }
+
+        /// <summary>
+        /// Checks the result of an operation whose shape is that of <paramref name="matrix"/>,
+        /// and returns the labels that the result takes over from it.
+        /// </summary>
+        internal static BE<T> PrepareResult<T1, T2>(ref Matrix<T> matrix, ref Vector<T2> vector, ResultKind kind, ref Matrix<T> result)
+        {
+            if (!ReferenceEquals(result, null))
+                matrix.YF("matrix", result, "result");
+            return matrix.metaData;
+        }
+
+        /// <summary>
+        /// The one-operand form of <see cref="PrepareResult"/>.
+        /// </summary>
+        internal static BE<T> YF(ref Matrix<T> matrix, ref Matrix<T> result)
+        {
+            if (!ReferenceEquals(result, null))
+                matrix.YF("matrix", result, "result");
+            return matrix.metaData;
+        }
+
+        /// <summary>
+        /// Gives the result of an operation the labels of its operand.
+        /// </summary>
+        internal Matrix<T> FinishResult(BE<T> metaData)
+        {
+            this.metaData = metaData;
+            return this;
+        }
+
+        /// <summary>
+        /// The same as <see cref="FinishResult"/>.
+        /// </summary>
+        internal Matrix<T> YF(BE<T> metaData)
+        {
+            return FinishResult(metaData);
+        }
+
+        /// <summary>
+        /// Copies the matrix to <paramref name="destination"/> or, when it is <c>null</c>, to a
+        /// new matrix made with the cloning method.
+        /// </summary>
+        public Matrix<T> CopyToOrClone(Matrix<T> destination, CloningMethod method)
+        {
+            if (ReferenceEquals(destination, null))
+                return Clone(method);
+            return CopyTo(destination, TransposeOperation.None);
+        }
+
+        /// <summary>
+        /// Checks that a result matrix has the shape of this matrix and can be written.
+        /// </summary>
+        internal void ValidateResult(Matrix<T> result, string name)
+        {
+            YF("this", result, name);
+            result.EnsureWritable();
+        }
+
+        #endregion
+
+        #region Rank, equality, formatting and disposal
+
+        /// <summary>
+        /// The number of singular values greater than <paramref name="tolerance"/>. A negative
+        /// tolerance asks for the default: the largest dimension times the machine precision
+        /// times the largest singular value.
+        /// </summary>
+        public override int Rank(T tolerance)
+        {
+            var singularValues = GetSingularValues();
+            if (singularValues.Length == 0)
+                return 0;
+            T largest = singularValues.AbsoluteMax();
+            if (Operations<T>.Sign(tolerance) < 0)
+                tolerance = Operations<T>.Multiply(Operations<T>.Multiply(
+                    Operations<T>.FromInt32(Math.Max(RowCount, ColumnCount)), Operations<T>.Epsilon), largest);
+            int rank = 0;
+            for (int i = 0; i < singularValues.Length; i++)
+                if (Operations<T>.GreaterThan(Operations<T>.Abs(singularValues.GetValue(i)), tolerance))
+                    rank++;
+            return rank;
+        }
+
+        public bool Equals(Matrix<T> other)
+        {
+            return Equals((object)other);
+        }
+
+        /// <summary>
+        /// Matrices are equal when they have the same shape and the same elements.
+        /// </summary>
+        public override bool Equals(object obj)
+        {
+            var other = obj as Matrix<T>;
+            if (ReferenceEquals(other, null))
+                return false;
+            if (ReferenceEquals(other, this))
+                return true;
+            if (other.RowCount != RowCount || other.ColumnCount != ColumnCount)
+                return false;
+            for (int j = 0; j < ColumnCount; j++)
+                for (int i = 0; i < RowCount; i++)
+                    if (Operations<T>.NotEqualTo(GetValue(i, j), other.GetValue(i, j)))
+                        return false;
+            return true;
+        }
+
+        public override int GetHashCode()
+        {
+            return RowCount * 31 + ColumnCount;
+        }
+
+        public override string ToString()
+        {
+            return ToString(null, null);
+        }
+
+        /// <summary>
+        /// The rows in brackets, each a bracketed list of its formatted elements.
+        /// </summary>
+        public virtual string ToString(string format, IFormatProvider formatProvider)
+        {
+            var text = new System.Text.StringBuilder("[");
+            for (int i = 0; i < RowCount; i++)
+            {
+                if (i > 0)
+                    text.Append(",");
+                text.Append(GetRow(i).ToString(format, formatProvider));
+            }
+            return text.Append("]").ToString();
+        }
+
+        /// <summary>
+        /// Releases nothing: a matrix holds managed storage only.
+        /// </summary>
+        public void Dispose()
+        {
+        }
+
+        public override void GetObjectData(SerializationInfo info, StreamingContext context)
+        {
+            if (info == null)
+                throw new ArgumentNullException("info");
+            info.AddValue("rowCount", RowCount);
+            info.AddValue("columnCount", ColumnCount);
+        }
+
+        #endregion
+    }
+}
