@@ -31,6 +31,23 @@ namespace Extreme
         }
 
         /// <summary>
+        /// Sorts keys[start .. start + length - 1] ascending and moves values[i] along with
+        /// keys[i].
+        /// </summary>
+        public static void BB<T>(int[] keys, T[] values, int start, int length)
+        {
+            Array.Sort(keys, values, start, length);
+        }
+
+        /// <summary>
+        /// The whole array as a slice from index 0 with stride 1.
+        /// </summary>
+        public static Extreme.Collections.ArraySlice<T> V<T>(T[] values)
+        {
+            return new Extreme.Collections.ArraySlice<T>(values);
+        }
+
+        /// <summary>
         /// Binary search for <paramref name="value"/> in the ascending elements
         /// values[start .. start + length - 1]. Returns whether it is there; the position is its
         /// index, or else the index where it would be inserted.

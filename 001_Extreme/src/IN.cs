@@ -118,7 +118,7 @@ namespace Extreme
                     throw new ArgumentNullException("vector");
                 // The vector has to be at least as long as the number of reflectors.
                 if (vector.Length < Math.Min(O.BaseMatrix.ColumnCount, O.BaseMatrix.RowCount))
-                    throw Vector<A>.YF("vector");
+                    throw Vector<A>.CreateTooShortException("vector");
                 O.Decompose();
                 var storage = vector.YF();
                 CoreImplementations<A>.Decompositions.QROrthogonalMultiply(MatrixOperationSide.Left, operation, vector.Length, 1,

@@ -181,7 +181,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override T[] ToArray()
         {
             // The new array starts out zero-filled, so only the band needs to be written.
-            T[] result = ArrayHelper.CreateArray<T>(Length);
+            T[] result = new T[Length];
             if (storage.Stride == 1)
                 Array.Copy(storage.Values, storage.Offset, result, startIndex, endIndex - startIndex);
             else
@@ -230,7 +230,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
         public override bool TryEnsureWritable(int startIndex, int endIndex)
         {
-            if (VectorAttributeHelper.IsLocked(Attributes))
+            if (Attributes.IsReadOnly)
                 return false;
             // Here endIndex is inclusive, while this.endIndex is exclusive, hence the >=
             // comparison and the + 1 below.
@@ -238,7 +238,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             {
                 // Sparse vectors keep their band fixed, so a write outside it is refused rather
                 // than widening the band.
-                if (VectorAttributeHelper.IsSparse(Attributes))
+                if (Attributes.HasReadOnlyElements)
                     return false;
                 // EnlargeBand always allocates owned storage, so the clone that follows only
                 // matters when the band did not grow.
@@ -251,11 +251,11 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
         public override bool TryEnsureWritable(int index)
         {
-            if (VectorAttributeHelper.IsLocked(Attributes))
+            if (Attributes.IsReadOnly)
                 return false;
             if (index < startIndex || index >= endIndex)
             {
-                if (VectorAttributeHelper.IsSparse(Attributes))
+                if (Attributes.HasReadOnlyElements)
                     return false;
                 // The band widens only as far as needed to include index. For example, band [3,6)
                 // with index 8 becomes [3,9).
@@ -369,7 +369,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (index < 0)
                 throw new ArgumentOutOfRangeException("index");
             if (index + Length > vector.Length)
-                throw VectorLengthExceeded("vector");
+                throw CreateTooShortException("vector");
 
             // If vector is dense, do the following to speed things up:
             DenseVector<T> denseVector = vector as DenseVector<T>;
@@ -437,7 +437,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // The bound ignores index, so a nonzero index with array.Length close to Length can
             // write past the end of the array.
             if (Length > array.Length)
-                throw VectorLengthExceeded("array");
+                throw CreateTooShortException("array");
 
             // Zero the vector up to the band.
             for (int i = 0; i < startIndex; i++)
@@ -969,7 +969,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             info.AddValue("endIndex", endIndex);
             // The band is saved compactly, with stride 1, so the deserializing constructor can
             // read it back at offset 0.
-            T[] values = ArrayHelper.CreateArray<T>(endIndex - startIndex);
+            T[] values = new T[endIndex - startIndex];
 
             for (int i = startIndex; i < endIndex; i++)
             {

@@ -3539,7 +3539,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 if (index < 0)
                     throw new ArgumentOutOfRangeException("index");
                 if (index + Length > vector.Length)
-                    throw Vector<T>.LengthMismatch("vector");
+                    throw Vector<T>.CreateTooShortException("vector");
 
                 // The destination range is cleared first, because only stored entries are written
                 // afterwards.
@@ -3930,7 +3930,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 if (index < 0)
                     throw new ArgumentOutOfRangeException("index");
                 if (index + Length > vector.Length)
-                    throw Vector<T>.LengthMismatch("vector");
+                    throw Vector<T>.CreateTooShortException("vector");
 
                 if (index == 0 && vector.Length == Length)
                     vector.SetToZero();

@@ -231,13 +231,13 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		{
 			var slice = vector.FE();
 
-			var requiredCapacity = storedCount + slice.get_O();
+			var requiredCapacity = storedCount + slice.Size;
 			if (requiredCapacity > storedIndexes.Length)
 			    this.YF(Math.Max(2 * storedIndexes.Length, requiredCapacity));
 
-			System.Array.Copy(slice.get_O(), slice.get_V(), storedIndexes, storedCount, slice.get_O());
-			System.Array.Copy(slice.get_O(), slice.get_V(), storedValues, storedCount, slice.get_O());
-			storedCount += slice.get_O();
+			System.Array.Copy(slice.Indexes, slice.Beg, storedIndexes, storedCount, slice.Size);
+			System.Array.Copy(slice.Values, slice.Beg, storedValues, storedCount, slice.Size);
+			storedCount += slice.Size;
 		}
 
 		internal void dok()
@@ -318,7 +318,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			// For storage restricted in the way OH.AB tests, only positions that already hold an
 			// entry count as writable. A single missing index in the range makes the whole call
 			// fail.
-			if (OH.AB(Attributes))
+			if (Attributes.HasReadOnlyElements)
 			{
 				for (int i = startIndex; i < endIndex; i++)
 				{
@@ -348,7 +348,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			if (Attributes.IsReadOnly)
 			    return false;
 
-			if (OH.AB(Attributes))
+			if (Attributes.HasReadOnlyElements)
 			{
 				int position;
 				if (!TryFind(index, out position))
@@ -514,7 +514,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			    throw new ArgumentOutOfRangeException("index");
 
 			if ((index + Length) > vector.Length)
-			    throw Vector<T>.YF("vector");
+			    throw Vector<T>.CreateTooShortException("vector");
 
 			// Zero-out the entries in vector where this is zero
 			if (index == 0 && vector.Length == Length)
@@ -943,20 +943,20 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			if (rvec != null)
 			{
 				var rslice = rvec.FE();
-				switch (rslice.get_O())
+				switch (rslice.Size)
 				{
 					case 0: return Operations<T>.Zero;
 					case 1:
-						int hpos = rslice.get_V();
+						int hpos = rslice.Beg;
 						int ipos;
-						if (TryFind(rslice.get_O()[hpos], out ipos))
-						    return Operations<T>.Multiply(storedValues[ipos], rslice.get_O()[hpos]);
+						if (TryFind(rslice.Indexes[hpos], out ipos))
+						    return Operations<T>.Multiply(storedValues[ipos], rslice.Values[hpos]);
 						return Operations<T>.Zero;
 				}
 
 				// If the second vector is sparse and contains a different amount
 				// of entries, let the sparse dot product class deal with it.
-				return RO<T>.O(this, (QO<T>)vector);
+				return SparseVectorDotProduct<T>.DotProduct(this, (QO<T>)vector);
 			}
 
 			// If the other vector is a dense vector, call out to optimized kernels

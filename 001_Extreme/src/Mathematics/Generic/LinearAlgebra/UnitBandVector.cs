@@ -356,7 +356,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       if (index < 0)
         throw new ArgumentOutOfRangeException("index");
       if (index + Length > vector.Length)
-        throw DimensionMismatchException("vector");
+        throw CreateTooShortException("vector");
       DenseVector<T> dense = vector as DenseVector<T>;
       if (!object.ReferenceEquals(dense, null))
         return CopyTo(dense, index);
@@ -396,8 +396,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         ptr += vector.Storage.Stride;
       }
       CoreImplementations<T>.LinearAlgebra.Copy(endIndex - startIndex,
-        storage.Values.DataSource(storage.Offset, storage.Stride), 
-        vector.Storage.Values.DataSource(ptr, vector.Storage.Stride));
+        storage, 
+        new ArraySlice<T>(vector.Storage.Values, ptr, vector.Storage.Stride));
       // Moves past the copied band so the trailing loop starts at the next target element.
       ptr += vector.Storage.Stride * (endIndex - startIndex);
       for (int i = index + endIndex; i < vector.endIndex; i++)

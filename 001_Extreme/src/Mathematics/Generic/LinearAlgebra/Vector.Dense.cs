@@ -429,7 +429,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                     T value = values[i];
                     // Zero components are skipped so the sparse vector stores only nonzeros.
                     if (!Operations<T>.IsZero(value))
-                        sparse.SetNonzeroValue(value, i + index);
+                        sparse.YF(value, i + index);
                 }
             }
             else
@@ -438,7 +438,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 {
                     T value = storage[i];
                     if (!Operations<T>.IsZero(value))
-                        sparse.SetNonzeroValue(value, i + index);
+                        sparse.YF(value, i + index);
                 }
             }
             return vector;

@@ -1,0 +1,18 @@
+namespace Extreme
+{
+    /// <summary>
+    /// A sparse vector that works with dense arrays without making a vector of them.
+    /// </summary>
+    internal interface JO<A>
+    {
+        /// <summary>
+        /// Adds factor times this vector to the dense array y.
+        /// </summary>
+        void DE(A[] y, A factor);
+
+        /// <summary>
+        /// The dot product of this vector with the dense array x.
+        /// </summary>
+        A EE(A[] x);
+    }
+}
