@@ -338,6 +338,14 @@ namespace Extreme.Mathematics.Generic
             return Operations<T>.IsNaN(GetValue(row, column));
         }
 
+        /// <summary>
+        /// Gets whether the diagonal elements are ones that are not stored.
+        /// </summary>
+        public virtual bool IsUnitDiagonal
+        {
+            get { return attributes.IsUnitDiagonal; }
+        }
+
         public virtual bool IsSymmetrical
         {
             get
@@ -558,6 +566,22 @@ namespace Extreme.Mathematics.Generic
         }
 
         /// <summary>
+        /// Gets whether <see cref="Reshape"/> can give a matrix that shares the elements.
+        /// </summary>
+        public virtual bool CanReshape
+        {
+            get { return false; }
+        }
+
+        /// <summary>
+        /// The elements in one vector, column after column.
+        /// </summary>
+        public virtual Vector<T> ReshapeAsVector()
+        {
+            return Vector<T>.Create(ToArray(MatrixElementOrder.ColumnMajor), true);
+        }
+
+        /// <summary>
         /// Returns a matrix with the same elements in the given shape, in column-major order; it
         /// shares the elements where the storage allows, otherwise it is a copy.
         /// </summary>
@@ -691,10 +715,7 @@ namespace Extreme.Mathematics.Generic
 
         public virtual Matrix<T> MultiplyInPlace(T factor)
         {
-            for (int j = 0; j < ColumnCount; j++)
-                for (int i = 0; i < RowCount; i++)
-                    SetValue(Operations<T>.Multiply(factor, GetValue(i, j)), i, j);
-            return this;
+            return MultiplyCore(factor, this);
         }
 
         public Matrix<T> DivideInPlace(T divisor)
@@ -750,6 +771,225 @@ namespace Extreme.Mathematics.Generic
                 SetValue(value, i, column2);
             }
             return this;
+        }
+
+        #endregion
+
+        #region Products, scaling and norms
+
+        /// <summary>
+        /// result = factor * this; a new dense matrix when <paramref name="result"/> is
+        /// <c>null</c>.
+        /// </summary>
+        protected virtual Matrix<T> MultiplyCore(T factor, Matrix<T> result)
+        {
+            return MapInto(x => Operations<T>.Multiply(factor, x), result);
+        }
+
+        /// <summary>
+        /// The product of this matrix and <paramref name="matrix"/>: op(this) * op(matrix) when
+        /// <paramref name="side"/> is Left, op(matrix) * op(this) when it is Right.
+        /// <paramref name="leftOperation"/> applies to this matrix and
+        /// <paramref name="rightOperation"/> to the other.
+        /// </summary>
+        protected internal virtual Matrix<T> MultiplyCore(MatrixOperationSide side, TransposeOperation leftOperation,
+            Matrix<T> matrix, TransposeOperation rightOperation, Matrix<T> result)
+        {
+            if (ReferenceEquals(matrix, null))
+                throw new ArgumentNullException("matrix");
+            Matrix<T> left = this, right = matrix;
+            TransposeOperation leftOp = leftOperation, rightOp = rightOperation;
+            if (side == MatrixOperationSide.Right)
+            {
+                left = matrix; right = this;
+                leftOp = rightOperation; rightOp = leftOperation;
+            }
+            ThrowHelper.CheckProductDimensions(left, leftOp, right, rightOp);
+            int rowCount = left.GetRowCount(leftOp);
+            int columnCount = right.GetColumnCount(rightOp);
+            int inner = left.GetColumnCount(leftOp);
+            if (ReferenceEquals(result, null))
+                result = Create(rowCount, columnCount);
+            else if (result.RowCount != rowCount || result.ColumnCount != columnCount)
+                throw new DimensionMismatchException();
+            else if (ReferenceEquals(result, left) || ReferenceEquals(result, right))
+            {
+                var product = MultiplyCore(side, leftOperation, matrix, rightOperation, null);
+                return product.CopyTo(result, TransposeOperation.None);
+            }
+            for (int i = 0; i < rowCount; i++)
+                for (int j = 0; j < columnCount; j++)
+                {
+                    T sum = Operations<T>.Zero;
+                    for (int k = 0; k < inner; k++)
+                        sum = Operations<T>.Add(sum, Operations<T>.Multiply(GetOperand(left, leftOp, i, k), GetOperand(right, rightOp, k, j)));
+                    result.SetValue(sum, i, j);
+                }
+            return result;
+        }
+
+        /// <summary>
+        /// Element (row, column) of op(matrix).
+        /// </summary>
+        private static T GetOperand(Matrix<T> matrix, TransposeOperation operation, int row, int column)
+        {
+            T value = operation.IsTransposed() ? matrix.GetValue(column, row) : matrix.GetValue(row, column);
+            return (operation & TransposeOperation.Conjugate) != 0 ? Operations<T>.Conjugate(value) : value;
+        }
+
+        /// <summary>
+        /// result = op(this) + factor * op(other).
+        /// </summary>
+        protected virtual Matrix<T> AddScaledAsLeftCore(TransposeOperation leftOperation, T factor,
+            Matrix<T> other, TransposeOperation rightOperation, Matrix<T> result)
+        {
+            if (ReferenceEquals(other, null))
+                throw new ArgumentNullException("other");
+            int rowCount = GetRowCount(leftOperation);
+            int columnCount = GetColumnCount(leftOperation);
+            if (other.GetRowCount(rightOperation) != rowCount || other.GetColumnCount(rightOperation) != columnCount)
+                throw new DimensionMismatchException(DimensionType.Row, "other", DimensionType.Row);
+            if (ReferenceEquals(result, null))
+                result = Create(rowCount, columnCount);
+            else if (result.RowCount != rowCount || result.ColumnCount != columnCount)
+                throw new DimensionMismatchException();
+            var left = ReferenceEquals(result, this) && leftOperation != TransposeOperation.None ? Clone() : this;
+            var right = ReferenceEquals(result, other) && rightOperation != TransposeOperation.None ? other.Clone() : other;
+            for (int j = 0; j < columnCount; j++)
+                for (int i = 0; i < rowCount; i++)
+                    result.SetValue(Operations<T>.Add(GetOperand(left, leftOperation, i, j),
+                        Operations<T>.Multiply(factor, GetOperand(right, rightOperation, i, j))), i, j);
+            return result;
+        }
+
+        public virtual Matrix<T> ElementwiseMultiplyInPlace(Matrix<T> matrix)
+        {
+            return MapInto(Operations<T>.Multiply, this, matrix, this);
+        }
+
+        public virtual Matrix<T> ElementwiseDivideInPlace(Matrix<T> matrix)
+        {
+            return MapInto(Operations<T>.Divide, this, matrix, this);
+        }
+
+        /// <summary>
+        /// result(i, j) = factors[i] * this(i, j).
+        /// </summary>
+        protected virtual Matrix<T> ScaleRowsCore(Vector<T> factors, Matrix<T> result)
+        {
+            if (factors.Length != RowCount)
+                throw new DimensionMismatchException(DimensionType.Length, "factors", DimensionType.Row);
+            if (ReferenceEquals(result, null))
+                result = Create(RowCount, ColumnCount);
+            else
+                YF("this", result, "result");
+            for (int j = 0; j < ColumnCount; j++)
+                for (int i = 0; i < RowCount; i++)
+                    result.SetValue(Operations<T>.Multiply(factors.GetValue(i), GetValue(i, j)), i, j);
+            return result;
+        }
+
+        /// <summary>
+        /// result(i, j) = factors[j] * this(i, j).
+        /// </summary>
+        protected virtual Matrix<T> ScaleColumnsCore(Vector<T> factors, Matrix<T> result)
+        {
+            if (factors.Length != ColumnCount)
+                throw new DimensionMismatchException(DimensionType.Length, "factors", DimensionType.Column);
+            if (ReferenceEquals(result, null))
+                result = Create(RowCount, ColumnCount);
+            else
+                YF("this", result, "result");
+            for (int j = 0; j < ColumnCount; j++)
+                for (int i = 0; i < RowCount; i++)
+                    result.SetValue(Operations<T>.Multiply(factors.GetValue(j), GetValue(i, j)), i, j);
+            return result;
+        }
+
+        public T Norm(MatrixNorm norm)
+        {
+            return NormInternal(norm);
+        }
+
+        /// <summary>
+        /// The largest sum of the absolute values in a column.
+        /// </summary>
+        public T OneNorm()
+        {
+            return NormInternal(MatrixNorm.OneNorm);
+        }
+
+        /// <summary>
+        /// The largest sum of the absolute values in a row.
+        /// </summary>
+        public T InfinityNorm()
+        {
+            return NormInternal(MatrixNorm.InfinityNorm);
+        }
+
+        /// <summary>
+        /// The square root of the sum of the squared absolute values.
+        /// </summary>
+        public T FrobeniusNorm()
+        {
+            return NormInternal(MatrixNorm.FrobeniusNorm);
+        }
+
+        protected virtual T NormInternal(MatrixNorm norm)
+        {
+            T result = Operations<T>.Zero;
+            switch (norm)
+            {
+                case MatrixNorm.OneNorm:
+                    for (int j = 0; j < ColumnCount; j++)
+                    {
+                        T sum = Operations<T>.Zero;
+                        for (int i = 0; i < RowCount; i++)
+                            sum = Operations<T>.Add(sum, Operations<T>.Abs(GetValue(i, j)));
+                        result = Operations<T>.Max(result, sum);
+                    }
+                    return result;
+                case MatrixNorm.InfinityNorm:
+                    for (int i = 0; i < RowCount; i++)
+                    {
+                        T sum = Operations<T>.Zero;
+                        for (int j = 0; j < ColumnCount; j++)
+                            sum = Operations<T>.Add(sum, Operations<T>.Abs(GetValue(i, j)));
+                        result = Operations<T>.Max(result, sum);
+                    }
+                    return result;
+                case MatrixNorm.FrobeniusNorm:
+                    for (int j = 0; j < ColumnCount; j++)
+                        for (int i = 0; i < RowCount; i++)
+                        {
+                            T a = Operations<T>.Abs(GetValue(i, j));
+                            result = Operations<T>.Add(result, Operations<T>.Multiply(a, a));
+                        }
+                    return Operations<T>.Sqrt(result);
+                case MatrixNorm.Maximum:
+                    for (int j = 0; j < ColumnCount; j++)
+                        for (int i = 0; i < RowCount; i++)
+                            result = Operations<T>.Max(result, Operations<T>.Abs(GetValue(i, j)));
+                    return result;
+                default:
+                    throw new ArgumentOutOfRangeException("norm");
+            }
+        }
+
+        /// <summary>
+        /// A sparse matrix with the elements of one triangle of this matrix; with a unit diagonal
+        /// the diagonal is left out and taken to be ones.
+        /// </summary>
+        public virtual SparseMatrix<T> ExtractTriangle(MatrixTriangle triangleMode, MatrixDiagonal diagonalMode)
+        {
+            var result = new SparseCompressedColumnMatrix<T>(RowCount, ColumnCount, MatrixStructure.Triangular, triangleMode, diagonalMode);
+            foreach (var element in NonzeroComponents)
+            {
+                bool inTriangle = triangleMode == MatrixTriangle.Upper ? element.Row <= element.Column : element.Row >= element.Column;
+                if (inTriangle && !(element.Row == element.Column && diagonalMode == MatrixDiagonal.UnitDiagonal))
+                    result.SetValue(element.Value, element.Row, element.Column);
+            }
+            return result;
         }
 
         #endregion

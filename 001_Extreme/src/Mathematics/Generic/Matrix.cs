@@ -135,7 +135,7 @@ namespace Extreme.Mathematics.Generic
                     i++;
                 }
             }
-            return this;
+            return result;
         }
 
         #endregion
@@ -291,7 +291,7 @@ namespace Extreme.Mathematics.Generic
                     i++;
                 }
             }
-            return this;
+            return result;
         }
         #endregion
 

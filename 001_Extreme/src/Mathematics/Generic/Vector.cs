@@ -1001,6 +1001,25 @@ namespace Extreme.Mathematics.Generic
 
         #endregion
 
+        /// <summary>
+        /// Shows the elements of a vector in the debugger.
+        /// </summary>
+        internal sealed class DebugView
+        {
+            private readonly Vector<T> vector;
+
+            public DebugView(Vector<T> vector)
+            {
+                this.vector = vector;
+            }
+
+            [System.Diagnostics.DebuggerBrowsable(System.Diagnostics.DebuggerBrowsableState.RootHidden)]
+            public T[] Items
+            {
+                get { return vector.ToArray(); }
+            }
+        }
+
         #region Equality, formatting and serialization
 
         public bool Equals(Vector<T> other)

@@ -1,7 +1,6 @@
 #region Using directives
 
 using System;
-using Extreme.Mathematics.Collections;
 using Extreme.Mathematics.LinearAlgebra;
 using Enumerable = System.Linq.Enumerable;
 

@@ -831,7 +831,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             }
         }
 
-        internal ISparseStorageVector<T> GetColumnJoint(int column)
+        internal QO<T> GetColumnJoint(int column)
         {
             if (column < 0 || column >= ColumnCount)
                 throw new ArgumentOutOfRangeException("column");
@@ -2305,7 +2305,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             lastColumn = column;
         }
 
-        internal void SetValues(int column, ISparseStorageVector<T> vector)
+        internal void SetValues(int column, QO<T> vector)
         {
             // Like WriteValue, this requires column at least lastColumn and room in the arrays
             // from pointerB[column] onward. No capacity check is done here.
@@ -2316,11 +2316,11 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 pointerE[j] = pointerB[j];
             }
 
-            var data = vector.GetSparseStorage();
+            var data = vector.FE();
 
-            int n = data.Length;
-            Array.Copy(data.IndexArray, data.Offset, rows, pointerB[column], n);
-            Array.Copy(data.ValueArray, data.Offset, values, pointerB[column], n);
+            int n = data.Size;
+            Array.Copy(data.Indexes, data.Beg, rows, pointerB[column], n);
+            Array.Copy(data.Values, data.Beg, values, pointerB[column], n);
             nonzeroCount += n;
             pointerE[column] = nonzeroCount;
             lastColumn = column;
@@ -3436,7 +3436,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// stays valid after inserts shift the column.
         /// </summary>
         [System.Diagnostics.DebuggerTypeProxy(typeof(Vector<>.DebugView))]
-        private sealed class SparseColumn : Vector<T>, ISparseStorageVector<T>, IDenseAccumulator<T>
+        private sealed class SparseColumn : Vector<T>, QO<T>, JO<T>
         {
             private SparseCompressedColumnMatrix<T> matrix;
             private int column;
@@ -3619,9 +3619,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                     case 1:
                         return Operations<T>.Multiply.Invoke(values[start], vector.GetValue(rows[start]));
                     default:
-                        var sparse = vector as ISparseStorageVector<T>;
+                        var sparse = vector as QO<T>;
                         if (!ReferenceEquals(sparse, null))
-                            return SparseVectorOperations<T>.DotProduct(this, sparse);
+                            return SparseVectorDotProduct<T>.DotProduct(this, sparse);
 
                         var dense = vector as DenseVector<T>;
                         // Contiguous dense storage lets stored rows index the raw array directly.
@@ -3783,9 +3783,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 }
             }
 
-            SparseStorage<T> ISparseStorageVector<T>.GetSparseStorage()
+            SU<T> QO<T>.FE()
             {
-                return new SparseStorage<T>(
+                return new SU<T>(
                     matrix.pointerE[column] - matrix.pointerB[column],
                     new Array1D<int>(matrix.rows, matrix.pointerB[column]),
                     matrix.values);
@@ -3827,7 +3827,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 return target;
             }
 
-            void IDenseAccumulator<T>.AddScaledTo(T[] target, T factor)
+            void JO<T>.DE(T[] target, T factor)
             {
                 int start = matrix.pointerB[column];
                 int end = matrix.pointerE[column];
@@ -3837,7 +3837,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                     target[rows[i]] = Operations<T>.Add.Invoke(target[rows[i]], Operations<T>.Multiply.Invoke(factor, values[i]));
             }
 
-            T IDenseAccumulator<T>.DotProduct(T[] array)
+            T JO<T>.EE(T[] array)
             {
                 int start = matrix.pointerB[column];
                 int end = matrix.pointerE[column];
