@@ -92,6 +92,49 @@ namespace Extreme.Mathematics
             }
         }
 
+        /// <summary>
+        /// The structure that these attributes describe; General when none is set.
+        /// </summary>
+        public MatrixStructure Structure
+        {
+            get
+            {
+                if ((bits & Bits.Diagonal) != 0)
+                    return MatrixStructure.Diagonal;
+                if ((bits & Bits.Symmetric) != 0)
+                    return MatrixStructure.Symmetric;
+                if ((bits & Bits.Hermitian) != 0)
+                    return MatrixStructure.Hermitian;
+                if ((bits & Bits.SkewSymmetric) != 0)
+                    return MatrixStructure.SkewSymmetric;
+                switch (Triangle)
+                {
+                    case MatrixTriangle.Upper:
+                        return MatrixStructure.UpperTriangular;
+                    case MatrixTriangle.Lower:
+                        return MatrixStructure.LowerTriangular;
+                    default:
+                        return MatrixStructure.General;
+                }
+            }
+        }
+
+        /// <summary>
+        /// The triangle that may hold nonzero elements: Both unless exactly one triangle is set.
+        /// </summary>
+        public MatrixTriangle Triangle
+        {
+            get
+            {
+                Bits triangle = bits & (Bits.UpperTriangle | Bits.LowerTriangle);
+                if (triangle == Bits.UpperTriangle)
+                    return MatrixTriangle.Upper;
+                if (triangle == Bits.LowerTriangle)
+                    return MatrixTriangle.Lower;
+                return MatrixTriangle.Both;
+            }
+        }
+
         public bool IsStoredInUpperTriangle { get { return StorageTriangle == MatrixTriangle.Upper; } }
         public bool IsStoredInLowerTriangle { get { return StorageTriangle == MatrixTriangle.Lower; } }
 

@@ -221,6 +221,48 @@ namespace Extreme.Mathematics.Generic
         }
 
         /// <summary>
+        /// The structure of the matrix: general, triangular, symmetric, diagonal ...
+        /// </summary>
+        public MatrixStructure Structure
+        {
+            get { return attributes.Structure; }
+        }
+
+        /// <summary>
+        /// The triangle that may hold nonzero elements; Both for a general matrix.
+        /// </summary>
+        public MatrixTriangle MatrixTriangle
+        {
+            get { return attributes.Triangle; }
+        }
+
+        /// <summary>
+        /// Whether the diagonal elements are ones that are not stored.
+        /// </summary>
+        public MatrixDiagonal MatrixDiagonal
+        {
+            get { return attributes.IsUnitDiagonal ? MatrixDiagonal.UnitDiagonal : MatrixDiagonal.NonUnitDiagonal; }
+        }
+
+        /// <summary>
+        /// The triangle that holds the stored elements.
+        /// </summary>
+        public MatrixTriangle StorageTriangle
+        {
+            get { return attributes.StorageTriangle; }
+        }
+
+        public bool IsStoredInUpperTriangle
+        {
+            get { return attributes.IsStoredInUpperTriangle; }
+        }
+
+        public bool IsStoredInLowerTriangle
+        {
+            get { return attributes.IsStoredInLowerTriangle; }
+        }
+
+        /// <summary>
         /// The order in which the elements are stored.
         /// </summary>
         public virtual MatrixElementOrder ElementOrder
@@ -982,7 +1024,8 @@ namespace Extreme.Mathematics.Generic
         /// </summary>
         public virtual SparseMatrix<T> ExtractTriangle(MatrixTriangle triangleMode, MatrixDiagonal diagonalMode)
         {
-            var result = new SparseCompressedColumnMatrix<T>(RowCount, ColumnCount, MatrixStructure.Triangular, triangleMode, diagonalMode);
+            var result = new SparseCompressedColumnMatrix<T>(RowCount, ColumnCount,
+                triangleMode == MatrixTriangle.Upper ? MatrixStructure.UpperTriangular : MatrixStructure.LowerTriangular, triangleMode, diagonalMode);
             foreach (var element in NonzeroComponents)
             {
                 bool inTriangle = triangleMode == MatrixTriangle.Upper ? element.Row <= element.Column : element.Row >= element.Column;
