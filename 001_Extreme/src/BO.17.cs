@@ -9,7 +9,6 @@ namespace Extreme
     /// </summary>
     internal partial class BO<A>
     {
-        private static Func<Complex<A>, A> acc;
 
         /// <summary>
         /// Norm of an n-by-n triangular band matrix with k off-diagonals, stored by columns in ab.

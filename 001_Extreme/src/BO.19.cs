@@ -6,37 +6,37 @@ using Extreme.Mathematics.LinearAlgebra.Implementation;
 
 namespace Extreme
 {
-    internal partial class BO<T>
+    internal partial class BO<A>
     {
         #region DLAMCH
         /// <summary>
         /// DLAMCH determines machine parameters for the element type.
         /// </summary>
-        public static T DLAMCH(char CMACH)
+        public static A DLAMCH(char CMACH)
         {
             // RMACH keeps zero for any CMACH letter not matched below, so an unknown query returns
             // zero rather than throwing.
-            T RMACH = Operations<T>.Zero;
+            A RMACH = Operations<A>.Zero;
 
             // When abc is set it answers every query, and none of the computations below run.
             if (abc != null) return abc(CMACH);
 
             // Determine machine epsilon
-            T PositiveOne = Operations<T>.One;
-            T eps = Operations<T>.Zero;
+            A PositiveOne = Operations<A>.One;
+            A eps = Operations<A>.Zero;
             // PositiveOne is assigned from Operations<T>.One just above, so this comparison is
             // false for any type whose equality is reflexive and the halved-epsilon branch is the
             // one taken.
-            bool WasChanged = !Operations<T>.EqualTo(Operations<T>.One, PositiveOne);
+            bool WasChanged = !Operations<A>.EqualTo(Operations<A>.One, PositiveOne);
             if (!WasChanged)
             {
                 // Half of Operations<T>.Epsilon is the value returned for 'E'; 'P' doubles it
                 // back, so the two queries always differ by a factor of two.
-                eps = Operations<T>.Multiply(Operations<T>.Epsilon, Operations<T>.FromDouble(0.5));
+                eps = Operations<A>.Multiply(Operations<A>.Epsilon, Operations<A>.FromDouble(0.5));
             }
             else
             {
-                eps = Operations<T>.Epsilon;
+                eps = Operations<A>.Epsilon;
             }
 
             if (CMACH == 'E')
@@ -45,33 +45,33 @@ namespace Extreme
             }
             else if (CMACH == 'S')
             {
-                T MinPositiveValue = Operations<T>.MinPositiveValue;
-                T MaxValue = Operations<T>.MaxValue;
+                A MinPositiveValue = Operations<A>.MinPositiveValue;
+                A MaxValue = Operations<A>.MaxValue;
                 // sfmin is the reciprocal of the largest value; it is compared with the smallest
                 // positive value so that 'S' never returns a number whose reciprocal overflows.
-                T sfmin = Operations<T>.Divide(Operations<T>.One, MaxValue);
-                if (Operations<T>.Compare(sfmin, MinPositiveValue) >= 0)
+                A sfmin = Operations<A>.Divide(Operations<A>.One, MaxValue);
+                if (Operations<A>.Compare(sfmin, MinPositiveValue) >= 0)
                 {
                     // Scaling by (1 + eps) lifts the result just above 1/MaxValue, so that its
                     // reciprocal stays below MaxValue.
-                    MinPositiveValue = Operations<T>.Multiply(sfmin, Operations<T>.Add(Operations<T>.One, eps));
+                    MinPositiveValue = Operations<A>.Multiply(sfmin, Operations<A>.Add(Operations<A>.One, eps));
                 }
                 RMACH = MinPositiveValue;
             }
             else if (CMACH == 'B')
             {
                 // The base is fixed at 2 for every T and is not derived from the type.
-                RMACH = Operations<T>.FromInt32(2);
+                RMACH = Operations<A>.FromInt32(2);
             }
             else if (CMACH == 'P')
             {
-                RMACH = Operations<T>.Multiply(eps, Operations<T>.FromInt32(2));
+                RMACH = Operations<A>.Multiply(eps, Operations<A>.FromInt32(2));
             }
             else if (CMACH == 'N')
             {
                 // The mantissa digit count is fixed at 53 for every T and is not derived from the
                 // type.
-                RMACH = Operations<T>.FromInt32(53);
+                RMACH = Operations<A>.FromInt32(53);
             }
             else if (CMACH == 'R')
             {
@@ -86,7 +86,7 @@ namespace Extreme
             }
             else if (CMACH == 'U')
             {
-                RMACH = Operations<T>.MinPositiveValue;
+                RMACH = Operations<A>.MinPositiveValue;
             }
             else if (CMACH == 'L')
             {
@@ -94,11 +94,11 @@ namespace Extreme
             }
             else if (CMACH == 'O')
             {
-                RMACH = Operations<T>.MaxValue;
+                RMACH = Operations<A>.MaxValue;
             }
             else
             {
-                RMACH = Operations<T>.Zero;
+                RMACH = Operations<A>.Zero;
             }
             return RMACH;
         }
@@ -108,18 +108,18 @@ namespace Extreme
         /// <summary>
         /// Returns the sum of two values.
         /// </summary>
-        public static T Add(T X, T Y)
+        public static A Add(A X, A Y)
         {
             // R starts at zero but is always replaced by X + Y on the next line.
-            T R = Operations<T>.Zero;
-            R = Operations<T>.Add(X, Y);
+            A R = Operations<A>.Zero;
+            R = Operations<A>.Add(X, Y);
             return R;
         }
 
         /// <summary>
         /// Leaves both arguments unchanged.
         /// </summary>
-        public static void Ignore(ref T X, ref T Y)
+        public static void Ignore(ref A X, ref A Y)
         {
         }
         #endregion
@@ -184,7 +184,7 @@ namespace Extreme
         /// <param name="INFO">
         /// = 0: successful exit
         /// </param>
-        public static void DORM2R(MatrixOperationSide SIDE, TransposeOperation TRANS, int M, int N, int K, Array2D<T> A, Array1D<T> TAU, Array2D<T> C, Array1D<T> WORK, out int INFO)
+        public static void DORM2R(MatrixOperationSide SIDE, TransposeOperation TRANS, int M, int N, int K, Array2D<A> A, Array1D<A> TAU, Array2D<A> C, Array1D<A> WORK, out int INFO)
         {
             // INFO is zero on every exit that does not report a bad argument; the INFO = 0 further
             // down repeats this.
@@ -200,7 +200,7 @@ namespace Extreme
             int MI = 0;
             int NI = 0;
             int NQ;
-            T AII = Operations<T>.Zero;
+            A AII = Operations<A>.Zero;
             int LDA = A.LeadingDimension;
             int LDC = C.LeadingDimension;
             INFO = 0;
@@ -254,7 +254,7 @@ namespace Extreme
             {
                 // The error is reported with a positive argument index, and the routine then
                 // returns with C left unchanged.
-                CoreImplementations<T>.Blas.XERBLA("DORM2R", -INFO);
+                CoreImplementations<A>.Blas.XERBLA("DORM2R", -INFO);
                 return;
             }
 
@@ -314,11 +314,11 @@ namespace Extreme
                 AII = A[I, I];
                 // The reflector vector has an implicit unit leading entry, but A(I,I) holds the R
                 // diagonal. The entry is set to one for the call and then restored.
-                A[I, I] = Operations<T>.One;
+                A[I, I] = Operations<A>.One;
 
                 // WORK takes N entries when applying from the left and M when applying from the
                 // right. That is the minimum size stated for WORK.
-                O(SIDE, MI, NI, (ArraySlice<T>)A.ColumnFrom(I, I), TAU[I], C.From(IC, JC), WORK);
+                O(SIDE, MI, NI, (ArraySlice<A>)A.ColumnFrom(I, I), TAU[I], C.From(IC, JC), WORK);
 
                 // This restore must follow the call, or the R factor stored in A would be
                 // corrupted.
@@ -395,7 +395,7 @@ namespace Extreme
         /// <param name="INFO">
         /// = 0:  successful exit
         /// </param>
-        public static void DORMQR(MatrixOperationSide SIDE, TransposeOperation TRANS, int M, int N, int K, Array2D<T> A, Array1D<T> TAU, Array2D<T> C, Array1D<T> WORK, int LWORK, out int INFO)
+        public static void DORMQR(MatrixOperationSide SIDE, TransposeOperation TRANS, int M, int N, int K, Array2D<A> A, Array1D<A> TAU, Array2D<A> C, Array1D<A> WORK, int LWORK, out int INFO)
         {
             INFO = 0;
             bool APPLYLEFT;
@@ -419,7 +419,7 @@ namespace Extreme
             int MI = 0;
             // The T factor buffer is 65 by 64. NB is capped at 64 below, so an IB-by-IB triangular
             // factor always fits.
-            Array2D<T> TMATRIX = new Array2D<T>(65, 64);
+            Array2D<A> TMATRIX = new Array2D<A>(65, 64);
 
             int LDA = A.LeadingDimension;
             int LDC = C.LeadingDimension;
@@ -490,12 +490,12 @@ namespace Extreme
                           ManagedLapack.ToLapackChar(SIDE).ToString() +
                           ManagedLapack.ToLapackChar(TRANS).ToString(), M, N, K, -1));
                 LWKOPT = Math.Max(1, NW) * NB;
-                WORK[0] = Operations<T>.FromInt32(LWKOPT);
+                WORK[0] = Operations<A>.FromInt32(LWKOPT);
             }
 
             if (INFO != 0)
             {
-                CoreImplementations<T>.Blas.XERBLA("DORMQR", -INFO);
+                CoreImplementations<A>.Blas.XERBLA("DORMQR", -INFO);
                 return;
             }
             else if (LQUERY)
@@ -507,7 +507,7 @@ namespace Extreme
             if ((M == 0) || (N == 0) || (K == 0))
             {
                 // Nothing is applied on empty input, so the reported workspace size is 1.
-                WORK[0] = Operations<T>.FromInt32(1);
+                WORK[0] = Operations<A>.FromInt32(1);
                 return;
             }
             else
@@ -601,7 +601,7 @@ namespace Extreme
                 }
                 // WORK[0] is written again at the end, because the workspace it shares with the
                 // lower-level calls may have been overwritten.
-                WORK[0] = Operations<T>.FromInt32(LWKOPT);
+                WORK[0] = Operations<A>.FromInt32(LWKOPT);
             }
         }
         #endregion
@@ -670,7 +670,7 @@ namespace Extreme
         /// = 0:  successful exit
         /// </param>
         public static void DORMHR(MatrixOperationSide SIDE, TransposeOperation TRANS, int M, int N, int ILO, int IHI,
-                Array2D<T> A, Array1D<T> TAU, Array2D<T> C, Array1D<T> WORK, int LWORK, out int INFO)
+                Array2D<A> A, Array1D<A> TAU, Array2D<A> C, Array1D<A> WORK, int LWORK, out int INFO)
         {
             INFO = 0;
             bool LQUERY;
@@ -738,12 +738,12 @@ namespace Extreme
                     NB = Z(1, "DORMQR", ManagedLapack.ToLapackChar(SIDE).ToString() + ManagedLapack.ToLapackChar(TRANS).ToString(), M, NH, NH, -1);
                 }
                 LWKOPT = Math.Max(1, NW) * NB;
-                WORK[0] = Operations<T>.FromInt32(LWKOPT);
+                WORK[0] = Operations<A>.FromInt32(LWKOPT);
             }
 
             if (INFO != 0)
             {
-                CoreImplementations<T>.Blas.XERBLA("DORMHR", -INFO);
+                CoreImplementations<A>.Blas.XERBLA("DORMHR", -INFO);
                 return;
             }
             else if (LQUERY)
@@ -755,7 +755,7 @@ namespace Extreme
 
             if ((M == 0) || (N == 0) || (NH == 0))
             {
-                WORK[0] = Operations<T>.FromInt32(1);
+                WORK[0] = Operations<A>.FromInt32(1);
                 return;
             }
 
@@ -781,7 +781,7 @@ namespace Extreme
 
             // The code returned by the inner call is ignored. WORK[0] is reset to this routine's
             // own optimal size, which replaces the value the inner call wrote.
-            WORK[0] = Operations<T>.FromInt32(LWKOPT);
+            WORK[0] = Operations<A>.FromInt32(LWKOPT);
         }
         #endregion
 
@@ -791,13 +791,13 @@ namespace Extreme
         /// defined as the first n columns of a product of k elementary
         /// reflectors of order m, as returned by DGEQRF (unblocked code).
         /// </summary>
-        public static void DORG2R(int M, int N, int K, Array2D<T> A, Array1D<T> TAU, Array1D<T> WORK, out int INFO)
+        public static void DORG2R(int M, int N, int K, Array2D<A> A, Array1D<A> TAU, Array1D<A> WORK, out int INFO)
         {
             INFO = 0;
             int I;
             int J;
             int LDA = A.LeadingDimension;
-            Array1D<T> COLUMN;
+            Array1D<A> COLUMN;
 
             // Test the input arguments
             if (M < 0)
@@ -811,7 +811,7 @@ namespace Extreme
 
             if (INFO != 0)
             {
-                CoreImplementations<T>.Blas.XERBLA("DORG2R", -INFO);
+                CoreImplementations<A>.Blas.XERBLA("DORG2R", -INFO);
                 return;
             }
 
@@ -823,8 +823,8 @@ namespace Extreme
             for (J = K; J < N; J++)
             {
                 COLUMN = A.Column(J);
-                QQ.O<T>(M, Operations<T>.Zero, COLUMN);
-                A[J, J] = Operations<T>.One;
+                QQ.O<A>(M, Operations<A>.Zero, COLUMN);
+                A[J, J] = Operations<A>.One;
             }
 
             // The reflectors are applied backward, so each H(i) only touches the columns to its
@@ -839,15 +839,15 @@ namespace Extreme
                     // A[I,I] is set to one as the implicit leading reflector entry. Unlike the
                     // multiply routine, there is no restore, because line 777 overwrites the
                     // entry.
-                    A[I, I] = Operations<T>.One;
-                    O(MatrixOperationSide.Left, M - I, N - I - 1, (ArraySlice<T>)A.ColumnFrom(I, I), TAU[I], A.From(I, I + 1), WORK);
+                    A[I, I] = Operations<A>.One;
+                    O(MatrixOperationSide.Left, M - I, N - I - 1, (ArraySlice<A>)A.ColumnFrom(I, I), TAU[I], A.From(I, I + 1), WORK);
                 }
                 if (I + 1 < M)
-                    CoreImplementations<T>.Blas.MultiplyInPlace(M - I - 1, Operations<T>.Negate(TAU[I]), (ArraySlice<T>)A.ColumnFrom(I + 1, I));
-                A[I, I] = Operations<T>.Subtract(Operations<T>.One, TAU[I]);
+                    CoreImplementations<A>.Blas.MultiplyInPlace(M - I - 1, Operations<A>.Negate(TAU[I]), (ArraySlice<A>)A.ColumnFrom(I + 1, I));
+                A[I, I] = Operations<A>.Subtract(Operations<A>.One, TAU[I]);
 
                 // Set A(1:i-1,i) to zero
-                QQ.O<T>(I, Operations<T>.Zero, COLUMN);
+                QQ.O<A>(I, Operations<A>.Zero, COLUMN);
             }
         }
         #endregion
@@ -858,7 +858,7 @@ namespace Extreme
         /// defined as the first N columns of a product of K elementary
         /// reflectors of order M, as returned by DGEQRF.
         /// </summary>
-        public static void DORGQR(int M, int N, int K, Array2D<T> A, Array1D<T> TAU, Array1D<T> WORK, int LWORK, out int INFO)
+        public static void DORGQR(int M, int N, int K, Array2D<A> A, Array1D<A> TAU, Array1D<A> WORK, int LWORK, out int INFO)
         {
             INFO = 0;
             bool LQUERY;
@@ -875,13 +875,13 @@ namespace Extreme
             int NBMIN;
             int NX;
             int LDA = A.LeadingDimension;
-            Array1D<T> COLUMN;
+            Array1D<A> COLUMN;
 
             // The block size is looked up before the arguments are checked, so WORK[0] is written
             // even on the error paths.
             NB = Z(1, "DORGQR", " ", M, N, K, -1);
             LWKOPT = Math.Max(1, N) * NB;
-            WORK[0] = Operations<T>.FromInt32(LWKOPT);
+            WORK[0] = Operations<A>.FromInt32(LWKOPT);
             LQUERY = LWORK == -1;
 
             // Test the input arguments
@@ -898,7 +898,7 @@ namespace Extreme
 
             if (INFO != 0)
             {
-                CoreImplementations<T>.Blas.XERBLA("DORGQR", -INFO);
+                CoreImplementations<A>.Blas.XERBLA("DORGQR", -INFO);
                 return;
             }
             else if (LQUERY)
@@ -909,7 +909,7 @@ namespace Extreme
             // Quick return if possible
             if (N <= 0)
             {
-                WORK[0] = Operations<T>.FromInt32(1);
+                WORK[0] = Operations<A>.FromInt32(1);
                 return;
             }
 
@@ -947,7 +947,7 @@ namespace Extreme
                 for (J = KK; J < N; J++)
                 {
                     COLUMN = A.Column(J);
-                    QQ.O<T>(KK, Operations<T>.Zero, COLUMN);
+                    QQ.O<A>(KK, Operations<A>.Zero, COLUMN);
                 }
             }
             else
@@ -982,14 +982,14 @@ namespace Extreme
                     for (J = I; J < I + IB; J++)
                     {
                         COLUMN = A.Column(J);
-                        QQ.O<T>(I, Operations<T>.Zero, COLUMN);
+                        QQ.O<A>(I, Operations<A>.Zero, COLUMN);
                     }
                 }
             }
 
             // IWS is the size actually needed here, which may differ from the LWKOPT estimate
             // reported on a query.
-            WORK[0] = Operations<T>.FromInt32(IWS);
+            WORK[0] = Operations<A>.FromInt32(IWS);
         }
         #endregion
 
@@ -999,7 +999,7 @@ namespace Extreme
         /// product of IHI-ILO elementary reflectors of order N, as returned by
         /// DGEHRD.
         /// </summary>
-        public static void DORGHR(int N, int ILO, int IHI, Array2D<T> A, Array1D<T> TAU, Array1D<T> WORK, int LWORK, out int INFO)
+        public static void DORGHR(int N, int ILO, int IHI, Array2D<A> A, Array1D<A> TAU, Array1D<A> WORK, int LWORK, out int INFO)
         {
             INFO = 0;
             bool LQUERY;
@@ -1009,7 +1009,7 @@ namespace Extreme
             int NB;
             int NH;
             int LDA = A.LeadingDimension;
-            Array1D<T> COLUMN;
+            Array1D<A> COLUMN;
 
             // NH is the order of the trailing block to form. TAU is read from index ILO-1 for NH
             // entries.
@@ -1032,12 +1032,12 @@ namespace Extreme
             {
                 NB = Z(1, "DORGQR", " ", NH, NH, NH, -1);
                 LWKOPT = Math.Max(1, NH) * NB;
-                WORK[0] = Operations<T>.FromInt32(LWKOPT);
+                WORK[0] = Operations<A>.FromInt32(LWKOPT);
             }
 
             if (INFO != 0)
             {
-                CoreImplementations<T>.Blas.XERBLA("DORGHR", -INFO);
+                CoreImplementations<A>.Blas.XERBLA("DORGHR", -INFO);
                 return;
             }
             else if (LQUERY)
@@ -1048,7 +1048,7 @@ namespace Extreme
             // Quick return if possible
             if (N == 0)
             {
-                WORK[0] = Operations<T>.FromInt32(1);
+                WORK[0] = Operations<A>.FromInt32(1);
                 return;
             }
 
@@ -1058,11 +1058,11 @@ namespace Extreme
             for (J = IHI - 1; J >= ILO; J--)
             {
                 COLUMN = A.Column(J);
-                QQ.O<T>(J, Operations<T>.Zero, COLUMN);
+                QQ.O<A>(J, Operations<A>.Zero, COLUMN);
                 // Column J takes reflector entries J+1..IHI-1 from column J-1. With IHI = J+1 the
                 // count is zero.
-                QQ.O<T>(IHI - J - 1, A.ColumnFrom(J + 1, J - 1), COLUMN.From(J + 1));
-                QQ.O<T>(N - IHI, Operations<T>.Zero, COLUMN.From(IHI));
+                QQ.O<A>(IHI - J - 1, A.ColumnFrom(J + 1, J - 1), COLUMN.From(J + 1));
+                QQ.O<A>(N - IHI, Operations<A>.Zero, COLUMN.From(IHI));
             }
 
             // Rows and columns outside ILO..IHI-1 become identity, because Q acts there as the
@@ -1070,15 +1070,15 @@ namespace Extreme
             for (J = 0; J < ILO; J++)
             {
                 COLUMN = A.Column(J);
-                QQ.O<T>(N, Operations<T>.Zero, COLUMN);
-                A[J, J] = Operations<T>.One;
+                QQ.O<A>(N, Operations<A>.Zero, COLUMN);
+                A[J, J] = Operations<A>.One;
             }
 
             for (J = IHI; J < N; J++)
             {
                 COLUMN = A.Column(J);
-                QQ.O<T>(N, Operations<T>.Zero, COLUMN);
-                A[J, J] = Operations<T>.One;
+                QQ.O<A>(N, Operations<A>.Zero, COLUMN);
+                A[J, J] = Operations<A>.One;
             }
 
             if (NH > 0)
@@ -1089,7 +1089,7 @@ namespace Extreme
 
             // WORK[0] is reset to the value from the query, replacing the IWS that the inner call
             // wrote.
-            WORK[0] = Operations<T>.FromInt32(LWKOPT);
+            WORK[0] = Operations<A>.FromInt32(LWKOPT);
         }
         #endregion
 
@@ -1099,14 +1099,14 @@ namespace Extreme
         /// defined as the first m rows of a product of k elementary
         /// reflectors of order n, as returned by DGELQF (unblocked code).
         /// </summary>
-        public static void DORGL2(int M, int N, int K, Array2D<T> A, Array1D<T> TAU, Array1D<T> WORK, out int INFO)
+        public static void DORGL2(int M, int N, int K, Array2D<A> A, Array1D<A> TAU, Array1D<A> WORK, out int INFO)
         {
             INFO = 0;
             int I;
             int J;
             int LDA = A.LeadingDimension;
-            Array1D<T> COLUMN;
-            ArraySlice<T> ROW;
+            Array1D<A> COLUMN;
+            ArraySlice<A> ROW;
 
             // Test the input arguments
             if (M < 0)
@@ -1120,7 +1120,7 @@ namespace Extreme
 
             if (INFO != 0)
             {
-                CoreImplementations<T>.Blas.XERBLA("DORGL2", -INFO);
+                CoreImplementations<A>.Blas.XERBLA("DORGL2", -INFO);
                 return;
             }
 
@@ -1136,9 +1136,9 @@ namespace Extreme
                 for (J = 0; J < N; J++)
                 {
                     COLUMN = A.Column(J);
-                    QQ.O<T>(M - K, Operations<T>.Zero, COLUMN.From(K));
+                    QQ.O<A>(M - K, Operations<A>.Zero, COLUMN.From(K));
                     if ((J + 1 > K) && (J < M))
-                        A[J, J] = Operations<T>.One;
+                        A[J, J] = Operations<A>.One;
                 }
             }
 
@@ -1151,15 +1151,15 @@ namespace Extreme
                 {
                     if (I + 1 < M)
                     {
-                        A[I, I] = Operations<T>.One;
+                        A[I, I] = Operations<A>.One;
                         O(MatrixOperationSide.Right, M - I - 1, N - I, A.RowFrom(I, I), TAU[I], A.From(I + 1, I), WORK);
                     }
-                    CoreImplementations<T>.Blas.MultiplyInPlace(N - I - 1, Operations<T>.Negate(TAU[I]), A.RowFrom(I, I + 1));
+                    CoreImplementations<A>.Blas.MultiplyInPlace(N - I - 1, Operations<A>.Negate(TAU[I]), A.RowFrom(I, I + 1));
                 }
-                A[I, I] = Operations<T>.Subtract(Operations<T>.One, TAU[I]);
+                A[I, I] = Operations<A>.Subtract(Operations<A>.One, TAU[I]);
 
                 // Set A(i,1:i-1) to zero
-                QQ.O<T>(I, Operations<T>.Zero, ROW);
+                QQ.O<A>(I, Operations<A>.Zero, ROW);
             }
         }
         #endregion
@@ -1170,7 +1170,7 @@ namespace Extreme
         /// defined as the first M rows of a product of K elementary
         /// reflectors of order N, as returned by DGELQF.
         /// </summary>
-        public static void DORGLQ(int M, int N, int K, Array2D<T> A, Array1D<T> TAU, Array1D<T> WORK, int LWORK, out int INFO)
+        public static void DORGLQ(int M, int N, int K, Array2D<A> A, Array1D<A> TAU, Array1D<A> WORK, int LWORK, out int INFO)
         {
             INFO = 0;
             bool LQUERY;
@@ -1187,13 +1187,13 @@ namespace Extreme
             int NBMIN;
             int NX;
             int LDA = A.LeadingDimension;
-            Array1D<T> COLUMN;
+            Array1D<A> COLUMN;
 
             // Workspace scales with M here, not N, because the reflectors are applied from the
             // right to M rows.
             NB = Z(1, "DORGLQ", " ", M, N, K, -1);
             LWKOPT = Math.Max(1, M) * NB;
-            WORK[0] = Operations<T>.FromInt32(LWKOPT);
+            WORK[0] = Operations<A>.FromInt32(LWKOPT);
             LQUERY = LWORK == -1;
 
             // Test the input arguments
@@ -1210,7 +1210,7 @@ namespace Extreme
 
             if (INFO != 0)
             {
-                CoreImplementations<T>.Blas.XERBLA("DORGLQ", -INFO);
+                CoreImplementations<A>.Blas.XERBLA("DORGLQ", -INFO);
                 return;
             }
             else if (LQUERY)
@@ -1221,7 +1221,7 @@ namespace Extreme
             // Quick return if possible
             if (M <= 0)
             {
-                WORK[0] = Operations<T>.FromInt32(1);
+                WORK[0] = Operations<A>.FromInt32(1);
                 return;
             }
 
@@ -1259,7 +1259,7 @@ namespace Extreme
                 for (J = 0; J < KK; J++)
                 {
                     COLUMN = A.Column(J);
-                    QQ.O<T>(M - KK, Operations<T>.Zero, COLUMN.From(KK));
+                    QQ.O<A>(M - KK, Operations<A>.Zero, COLUMN.From(KK));
                 }
             }
             else
@@ -1294,14 +1294,14 @@ namespace Extreme
                     for (J = 0; J < I; J++)
                     {
                         COLUMN = A.Column(J);
-                        QQ.O<T>(IB, Operations<T>.Zero, COLUMN.From(I));
+                        QQ.O<A>(IB, Operations<A>.Zero, COLUMN.From(I));
                     }
                 }
             }
 
             // IWS is the size actually used; it differs from LWKOPT when blocking is skipped or NB
             // was reduced.
-            WORK[0] = Operations<T>.FromInt32(IWS);
+            WORK[0] = Operations<A>.FromInt32(IWS);
         }
         #endregion
     }

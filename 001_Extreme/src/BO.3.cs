@@ -8,8 +8,8 @@ namespace Extreme
     /// <summary>
     /// Provides managed implementations of LAPACK routines for complex matrices.
     /// </summary>
-    /// <typeparam name="T">A type supporting basic algebraic operations.</typeparam>
-    internal partial class BO<T>
+    /// <typeparam name="A">A type supporting basic algebraic operations.</typeparam>
+    internal partial class BO<A>
     {
         /// <summary>
         /// Computes the eigenvalues and Schur factorization of an upper Hessenberg matrix using the
@@ -33,22 +33,22 @@ namespace Extreme
         /// </param>
         public static void V
         (
-            bool wantT, bool wantZ, int n, int ilo, int ihi, Array2D<Complex<T>> h, Array1D<Complex<T>> w, int iLoZ,
-            int iHiZ, Array2D<Complex<T>> z, Array1D<Complex<T>> work, int lWork, out int info
+            bool wantT, bool wantZ, int n, int ilo, int ihi, Array2D<Complex<A>> h, Array1D<Complex<A>> w, int iLoZ,
+            int iHiZ, Array2D<Complex<A>> z, Array1D<Complex<A>> work, int lWork, out int info
         )
         {
             // Every path through this method sets info again before using it, so a caller that
             // ignores the query path still sees 0 unless the sweep runs out of iterations.
             info = 0;
-            Complex<T> h11 = Complex<T>.Zero;
-            Complex<T> h12 = Complex<T>.Zero;
-            Complex<T> h21 = Complex<T>.Zero;
-            Complex<T> h22 = Complex<T>.Zero;
-            Complex<T> det = Complex<T>.Zero;
-            Complex<T> rtDisc = Complex<T>.Zero;
-            Complex<T> swap = Complex<T>.Zero;
-            Complex<T> tr2 = Complex<T>.Zero;
-            T s = Operations<T>.Zero;
+            Complex<A> h11 = Complex<A>.Zero;
+            Complex<A> h12 = Complex<A>.Zero;
+            Complex<A> h21 = Complex<A>.Zero;
+            Complex<A> h22 = Complex<A>.Zero;
+            Complex<A> det = Complex<A>.Zero;
+            Complex<A> rtDisc = Complex<A>.Zero;
+            Complex<A> swap = Complex<A>.Zero;
+            Complex<A> tr2 = Complex<A>.Zero;
+            A s = Operations<A>.Zero;
             int i = 0;
             int inf = 0;
             int it = 0;
@@ -85,18 +85,18 @@ namespace Extreme
 
             bool sorted = false;
             string ch = new string(' ', 2);
-            Array2D<Complex<T>> H1 = new Array2D<Complex<T>>(1, 1);
+            Array2D<Complex<A>> H1 = new Array2D<Complex<A>>(1, 1);
 
             // The magnitude function is resolved once and cached in abp. Every magnitude
             // comparison below goes through cabs1, so changing it changes deflation, window and
             // shift decisions together.
             if (abp == null) abp = JB;
-            Func<Complex<T>, T> cabs1 = abp;
+            Func<Complex<A>, A> cabs1 = abp;
 
             info = 0;
             if (n == 0)
             {
-                work[0] = Complex<T>.One;
+                work[0] = Complex<A>.One;
                 return;
             }
             else
@@ -139,13 +139,13 @@ namespace Extreme
                     V(wantT, wantZ, n, ilo, ihi, nwr + 1, h, iLoZ, iHiZ, z, out ls, out ld, w, h, n, h, n, h, work, -1);
                     // The optimal size is the larger of what the shift sweep needs (3*nsr/2) and
                     // what the deflation step reported.
-                    lWkOpt = Math.Max(3 * nsr / 2, Operations<T>.ToInt32.Invoke(work[0].Re));
+                    lWkOpt = Math.Max(3 * nsr / 2, Operations<A>.ToInt32.Invoke(work[0].Re));
 
                     // A workspace query returns here, before any tuning value is read or h is
                     // changed.
                     if (lWork == -1)
                     {
-                        work[0] = new Complex<T>(Operations<T>.FromInt32.Invoke(lWkOpt), Operations<T>.FromInt32.Invoke(0));
+                        work[0] = new Complex<A>(Operations<A>.FromInt32.Invoke(lWkOpt), Operations<A>.FromInt32.Invoke(0));
                         return;
                     }
 
@@ -186,7 +186,7 @@ namespace Extreme
                         {
                             // An exact zero on the subdiagonal splits the matrix. If none is
                             // found, k ends at ilo - 1, so kTop becomes ilo.
-                            if (h[k, k - 1] == Complex<T>.Zero) break;
+                            if (h[k, k - 1] == Complex<A>.Zero) break;
                         }
                         kTop = k + 1;
 
@@ -209,7 +209,7 @@ namespace Extreme
                                 // The window grows by one row when the subdiagonal at its top edge
                                 // is larger than the one just above it, so the edge falls on the
                                 // smaller entry.
-                                if (Operations<T>.GreaterThan.Invoke(cabs1.Invoke(h[kwTop, kwTop - 1]), cabs1.Invoke(h[kwTop - 1, kwTop - 2])))
+                                if (Operations<A>.GreaterThan.Invoke(cabs1.Invoke(h[kwTop, kwTop - 1]), cabs1.Invoke(h[kwTop - 1, kwTop - 2])))
                                     nw++;
                             }
                         }
@@ -258,7 +258,7 @@ namespace Extreme
                                 ks = kBot - ns + 1;
                                 for (i = kBot; i >= ks + 1; i -= 2)
                                 {
-                                    w[i] = Operations<Complex<T>>.Add.Invoke(h[i, i], (Complex<T>)Operations<T>.Multiply.Invoke(Operations<T>.FromDouble.Invoke(0.75), cabs1.Invoke(h[i, i - 1])));
+                                    w[i] = Operations<Complex<A>>.Add.Invoke(h[i, i], (Complex<A>)Operations<A>.Multiply.Invoke(Operations<A>.FromDouble.Invoke(0.75), cabs1.Invoke(h[i, i - 1])));
                                     w[i - 1] = w[i];
                                 }
                             }
@@ -289,25 +289,25 @@ namespace Extreme
                                     if (ks >= kBot)
                                     {
                                         // Use the eigenvalues of the trailing 2-by-2 block.
-                                        s = Operations<T>.Add.Invoke(Operations<T>.Add.Invoke(Operations<T>.Add.Invoke(
+                                        s = Operations<A>.Add.Invoke(Operations<A>.Add.Invoke(Operations<A>.Add.Invoke(
                                             cabs1.Invoke(h[kBot - 1, kBot - 1]), cabs1.Invoke(h[kBot, kBot - 1])),
                                             cabs1.Invoke(h[kBot - 1, kBot])), cabs1.Invoke(h[kBot, kBot]));
                                         // Dividing by the sum of magnitudes s keeps the products
                                         // below in range. The results are multiplied by s again at
                                         // the end.
-                                        h11 = Operations<Complex<T>>.Divide.Invoke(h[kBot - 1, kBot - 1], (Complex<T>)s);
-                                        h21 = Operations<Complex<T>>.Divide.Invoke(h[kBot, kBot - 1], (Complex<T>)s);
-                                        h12 = Operations<Complex<T>>.Divide.Invoke(h[kBot - 1, kBot], (Complex<T>)s);
-                                        h22 = Operations<Complex<T>>.Divide.Invoke(h[kBot, kBot], (Complex<T>)s);
-                                        tr2 = Operations<Complex<T>>.Divide.Invoke(Operations<Complex<T>>.Add.Invoke(h11, h22), (Complex<T>)Operations<T>.FromInt32.Invoke(2));
+                                        h11 = Operations<Complex<A>>.Divide.Invoke(h[kBot - 1, kBot - 1], (Complex<A>)s);
+                                        h21 = Operations<Complex<A>>.Divide.Invoke(h[kBot, kBot - 1], (Complex<A>)s);
+                                        h12 = Operations<Complex<A>>.Divide.Invoke(h[kBot - 1, kBot], (Complex<A>)s);
+                                        h22 = Operations<Complex<A>>.Divide.Invoke(h[kBot, kBot], (Complex<A>)s);
+                                        tr2 = Operations<Complex<A>>.Divide.Invoke(Operations<Complex<A>>.Add.Invoke(h11, h22), (Complex<A>)Operations<A>.FromInt32.Invoke(2));
                                         // det is (h11-tr2)(h22-tr2) - h12*h21, the negated
                                         // discriminant. The roots are tr2 ± sqrt(-det).
-                                        det = Operations<Complex<T>>.Subtract.Invoke(
-                                            Operations<Complex<T>>.Multiply.Invoke(Operations<Complex<T>>.Subtract.Invoke(h11, tr2), Operations<Complex<T>>.Subtract.Invoke(h22, tr2)),
-                                            Operations<Complex<T>>.Multiply.Invoke(h12, h21));
-                                        rtDisc = Complex<T>.Sqrt(Operations<Complex<T>>.Negate.Invoke(det));
-                                        w[kBot - 1] = Operations<Complex<T>>.Multiply.Invoke(Operations<Complex<T>>.Add.Invoke(tr2, rtDisc), (Complex<T>)s);
-                                        w[kBot] = Operations<Complex<T>>.Multiply.Invoke(Operations<Complex<T>>.Subtract.Invoke(tr2, rtDisc), (Complex<T>)s);
+                                        det = Operations<Complex<A>>.Subtract.Invoke(
+                                            Operations<Complex<A>>.Multiply.Invoke(Operations<Complex<A>>.Subtract.Invoke(h11, tr2), Operations<Complex<A>>.Subtract.Invoke(h22, tr2)),
+                                            Operations<Complex<A>>.Multiply.Invoke(h12, h21));
+                                        rtDisc = Complex<A>.Sqrt(Operations<Complex<A>>.Negate.Invoke(det));
+                                        w[kBot - 1] = Operations<Complex<A>>.Multiply.Invoke(Operations<Complex<A>>.Add.Invoke(tr2, rtDisc), (Complex<A>)s);
+                                        w[kBot] = Operations<Complex<A>>.Multiply.Invoke(Operations<Complex<A>>.Subtract.Invoke(tr2, rtDisc), (Complex<A>)s);
                                         ks = kBot - 1;
                                     }
                                 }
@@ -324,7 +324,7 @@ namespace Extreme
                                         sorted = true;
                                         for (i = ks; i < k; i++)
                                         {
-                                            if (Operations<T>.LessThan.Invoke(cabs1.Invoke(w[i]), cabs1.Invoke(w[i + 1])))
+                                            if (Operations<A>.LessThan.Invoke(cabs1.Invoke(w[i]), cabs1.Invoke(w[i + 1])))
                                             {
                                                 sorted = false;
                                                 swap = w[i];
@@ -341,9 +341,9 @@ namespace Extreme
                             {
                                 // Both entries end up holding the shift nearer h[kBot,kBot], so
                                 // the pair is applied as one repeated shift.
-                                if (Operations<T>.LessThan.Invoke(
-                                    cabs1.Invoke(Operations<Complex<T>>.Subtract.Invoke(w[kBot], h[kBot, kBot])),
-                                    cabs1.Invoke(Operations<Complex<T>>.Subtract.Invoke(w[kBot - 1], h[kBot, kBot]))))
+                                if (Operations<A>.LessThan.Invoke(
+                                    cabs1.Invoke(Operations<Complex<A>>.Subtract.Invoke(w[kBot], h[kBot, kBot])),
+                                    cabs1.Invoke(Operations<Complex<A>>.Subtract.Invoke(w[kBot - 1], h[kBot, kBot]))))
                                     w[kBot - 1] = w[kBot];
                                 else
                                     w[kBot] = w[kBot - 1];
@@ -382,7 +382,7 @@ namespace Extreme
                 }
                 // work[0] always returns the optimal workspace size, including after the
                 // small-matrix path.
-                work[0] = new Complex<T>(Operations<T>.FromInt32.Invoke(lWkOpt), Operations<T>.FromInt32.Invoke(0));
+                work[0] = new Complex<A>(Operations<A>.FromInt32.Invoke(lWkOpt), Operations<A>.FromInt32.Invoke(0));
             }
         }
 
@@ -408,7 +408,7 @@ namespace Extreme
         /// <param name="n">The number of columns in the matrix.</param>
         /// <param name="a">The matrix.</param>
         /// <param name="info">0 on success; a negative value indicates an invalid argument.</param>
-        public static void O(char type, int kl, int ku, T cFrom, T cTo, int m, int n, Array2D<Complex<T>> a, out int info)
+        public static void O(char type, int kl, int ku, A cFrom, A cTo, int m, int n, Array2D<Complex<A>> a, out int info)
         {
             info = 0;
             bool done = false;
@@ -418,15 +418,15 @@ namespace Extreme
             int k2 = 0;
             int k3 = 0;
             int k4 = 0;
-            T smlNum = Operations<T>.Zero;
-            T bigNum = Operations<T>.Zero;
-            T cFrom1 = Operations<T>.Zero;
-            T cFromC = Operations<T>.Zero;
-            T cTo1 = Operations<T>.Zero;
-            T cToC = Operations<T>.Zero;
-            T mul = Operations<T>.Zero;
+            A smlNum = Operations<A>.Zero;
+            A bigNum = Operations<A>.Zero;
+            A cFrom1 = Operations<A>.Zero;
+            A cFromC = Operations<A>.Zero;
+            A cTo1 = Operations<A>.Zero;
+            A cToC = Operations<A>.Zero;
+            A mul = Operations<A>.Zero;
             int lda = a.LeadingDimension;
-            Array1D<Complex<T>> column;
+            Array1D<Complex<A>> column;
 
             // Testing the input parameters.
             if (type == 'G') itype = 0;
@@ -440,7 +440,7 @@ namespace Extreme
 
             // Each error code is the negated position of the offending argument.
             if (itype == -1) info = -1;
-            else if (Operations<T>.EqualTo.Invoke(cFrom, Operations<T>.Zero) || O(cFrom)) info = -4;
+            else if (Operations<A>.EqualTo.Invoke(cFrom, Operations<A>.Zero) || O(cFrom)) info = -4;
             else if (O(cTo)) info = -5;
             else if (m < 0) info = -6;
             else if (n < 0 || (itype == 4 && n != m) || (itype == 5 && n != m)) info = -7;
@@ -456,7 +456,7 @@ namespace Extreme
             }
             if (info != 0)
             {
-                Mathematics.Generic.CoreImplementations<T>.Blas.XERBLA("ZLASCL", -info);
+                Mathematics.Generic.CoreImplementations<A>.Blas.XERBLA("ZLASCL", -info);
                 return;
             }
 
@@ -465,7 +465,7 @@ namespace Extreme
 
             // Get machine parameters.
             smlNum = DLAMCH('S');
-            bigNum = Operations<T>.Divide.Invoke(Operations<T>.One, smlNum);
+            bigNum = Operations<A>.Divide.Invoke(Operations<A>.One, smlNum);
 
             cFromC = cFrom;
             cToC = cTo;
@@ -475,31 +475,31 @@ namespace Extreme
             // applied directly.
             do
             {
-                cFrom1 = Operations<T>.Multiply.Invoke(cFromC, smlNum);
+                cFrom1 = Operations<A>.Multiply.Invoke(cFromC, smlNum);
                 // Only an infinite cFromC stays unchanged when multiplied by smlNum, because zero
                 // was rejected above.
-                if (Operations<T>.EqualTo.Invoke(cFrom1, cFromC))
+                if (Operations<A>.EqualTo.Invoke(cFrom1, cFromC))
                 {
                     // cFromC is an infinity. Multiply by a correctly signed zero for
                     // finite cToC, or a NaN if cToC is infinite.
-                    mul = Operations<T>.Divide.Invoke(cToC, cFromC);
+                    mul = Operations<A>.Divide.Invoke(cToC, cFromC);
                     done = true;
                     cTo1 = cToC;
                 }
                 else
                 {
-                    cTo1 = Operations<T>.Divide.Invoke(cToC, bigNum);
+                    cTo1 = Operations<A>.Divide.Invoke(cToC, bigNum);
                     // Only 0 or an infinity stays unchanged when divided by bigNum.
-                    if (Operations<T>.EqualTo.Invoke(cTo1, cToC))
+                    if (Operations<A>.EqualTo.Invoke(cTo1, cToC))
                     {
                         // cToC is either 0 or an infinity. In both cases, cToC itself
                         // serves as the correct multiplication factor.
                         mul = cToC;
                         done = true;
-                        cFromC = Operations<T>.One;
+                        cFromC = Operations<A>.One;
                     }
-                    else if (Operations<T>.GreaterThan.Invoke(Operations<T>.Abs(cFrom1), Operations<T>.Abs(cToC)) &&
-                        Operations<T>.NotEqualTo.Invoke(cToC, Operations<T>.Zero))
+                    else if (Operations<A>.GreaterThan.Invoke(Operations<A>.Abs(cFrom1), Operations<A>.Abs(cToC)) &&
+                        Operations<A>.NotEqualTo.Invoke(cToC, Operations<A>.Zero))
                     {
                         // The denominator is still too large, so this pass scales by smlNum and
                         // records that in cFromC.
@@ -507,7 +507,7 @@ namespace Extreme
                         done = false;
                         cFromC = cFrom1;
                     }
-                    else if (Operations<T>.GreaterThan.Invoke(Operations<T>.Abs(cTo1), Operations<T>.Abs(cFromC)))
+                    else if (Operations<A>.GreaterThan.Invoke(Operations<A>.Abs(cTo1), Operations<A>.Abs(cFromC)))
                     {
                         // The numerator is still too large, so this pass scales by bigNum and
                         // shrinks cToC to match.
@@ -517,7 +517,7 @@ namespace Extreme
                     }
                     else
                     {
-                        mul = Operations<T>.Divide.Invoke(cToC, cFromC);
+                        mul = Operations<A>.Divide.Invoke(cToC, cFromC);
                         done = true;
                     }
                 }
@@ -528,7 +528,7 @@ namespace Extreme
                     for (j = 0; j < n; j++)
                     {
                         column = a.Column(j);
-                        XN<T>.O(m, (Complex<T>)mul, (ArraySlice<Complex<T>>)column);
+                        XN<A>.O(m, (Complex<A>)mul, (ArraySlice<Complex<A>>)column);
                     }
                 }
                 else if (itype == 1)
@@ -537,7 +537,7 @@ namespace Extreme
                     for (j = 0; j < n; j++)
                     {
                         column = a.Column(j);
-                        XN<T>.O(m - j, (Complex<T>)mul, (ArraySlice<Complex<T>>)column.From(j));
+                        XN<A>.O(m - j, (Complex<A>)mul, (ArraySlice<Complex<A>>)column.From(j));
                     }
                 }
                 else if (itype == 2)
@@ -546,7 +546,7 @@ namespace Extreme
                     for (j = 0; j < n; j++)
                     {
                         column = a.Column(j);
-                        XN<T>.O(Math.Min(j + 1, m), (Complex<T>)mul, (ArraySlice<Complex<T>>)column);
+                        XN<A>.O(Math.Min(j + 1, m), (Complex<A>)mul, (ArraySlice<Complex<A>>)column);
                     }
                 }
                 else if (itype == 3)
@@ -555,7 +555,7 @@ namespace Extreme
                     for (j = 0; j < n; j++)
                     {
                         column = a.Column(j);
-                        XN<T>.O(Math.Min(j + 2, m), (Complex<T>)mul, (ArraySlice<Complex<T>>)column);
+                        XN<A>.O(Math.Min(j + 2, m), (Complex<A>)mul, (ArraySlice<Complex<A>>)column);
                     }
                 }
                 else if (itype == 4)
@@ -568,7 +568,7 @@ namespace Extreme
                         column = a.Column(j);
                         // In lower symmetric band storage, column j holds min(kl+1, n-j) entries
                         // starting at row 0.
-                        XN<T>.O(Math.Min(k3, k4 - j - 1), (Complex<T>)mul, (ArraySlice<Complex<T>>)column);
+                        XN<A>.O(Math.Min(k3, k4 - j - 1), (Complex<A>)mul, (ArraySlice<Complex<A>>)column);
                     }
                 }
                 else if (itype == 5)
@@ -581,8 +581,8 @@ namespace Extreme
                         column = a.Column(j);
                         // In upper symmetric band storage, column j starts at row max(ku-j, 0) and
                         // runs to row ku.
-                        XN<T>.O(k3 - Math.Max(k1 - j - 1, 1) + 1, (Complex<T>)mul,
-                            (ArraySlice<Complex<T>>)column.From(Math.Max(k1 - j - 1, 1) - 1));
+                        XN<A>.O(k3 - Math.Max(k1 - j - 1, 1) + 1, (Complex<A>)mul,
+                            (ArraySlice<Complex<A>>)column.From(Math.Max(k1 - j - 1, 1) - 1));
                     }
                 }
                 else if (itype == 6)
@@ -597,8 +597,8 @@ namespace Extreme
                         column = a.Column(j);
                         // General band storage keeps kl extra rows at the top, so rows from
                         // max(kl+ku-j, kl) through min(2kl+ku, kl+ku+m-j-1) are scaled.
-                        XN<T>.O(Math.Min(k3, k4 - j - 1) - Math.Max(k1 - j - 1, k2) + 1, (Complex<T>)mul,
-                            (ArraySlice<Complex<T>>)column.From(Math.Max(k1 - j - 1, k2) - 1));
+                        XN<A>.O(Math.Min(k3, k4 - j - 1) - Math.Max(k1 - j - 1, k2) + 1, (Complex<A>)mul,
+                            (ArraySlice<Complex<A>>)column.From(Math.Max(k1 - j - 1, k2) - 1));
                     }
                 }
             } while (!done);
@@ -611,10 +611,10 @@ namespace Extreme
         /// <param name="zz">The vector.</param>
         /// <param name="scale">The scale factor.</param>
         /// <param name="ssq">The scaled sum of squares.</param>
-        public static void Z(int n, ArraySlice<Complex<T>> zz, ref T scale, ref T ssq)
+        public static void Z(int n, ArraySlice<Complex<A>> zz, ref A scale, ref A ssq)
         {
             int ix = 0;
-            T temp1 = Operations<T>.Zero;
+            A temp1 = Operations<A>.Zero;
             var x = zz.AsArray1D();
             int incx = zz.Stride;
             // The invariant is that scale^2 * ssq equals the running sum of squares. For example,
@@ -625,29 +625,29 @@ namespace Extreme
                 {
                     // Real and imaginary parts are added as separate entries, so each complex
                     // element adds its squared modulus.
-                    temp1 = Operations<T>.Abs(x[ix].Re);
-                    if (Operations<T>.GreaterThan.Invoke(temp1, Operations<T>.Zero) || O(temp1))
+                    temp1 = Operations<A>.Abs(x[ix].Re);
+                    if (Operations<A>.GreaterThan.Invoke(temp1, Operations<A>.Zero) || O(temp1))
                     {
-                        if (Operations<T>.LessThan.Invoke(scale, temp1))
+                        if (Operations<A>.LessThan.Invoke(scale, temp1))
                         {
-                            ssq = Operations<T>.Add.Invoke(Operations<T>.Multiply.Invoke(ssq, Operations<T>.Pow(
-                                Operations<T>.Divide.Invoke(scale, temp1), 2)), Operations<T>.FromInt32.Invoke(1));
+                            ssq = Operations<A>.Add.Invoke(Operations<A>.Multiply.Invoke(ssq, Operations<A>.Pow(
+                                Operations<A>.Divide.Invoke(scale, temp1), 2)), Operations<A>.FromInt32.Invoke(1));
                             scale = temp1;
                         }
                         else
-                            ssq = Operations<T>.Add.Invoke(ssq, Operations<T>.Pow(Operations<T>.Divide.Invoke(temp1, scale), 2));
+                            ssq = Operations<A>.Add.Invoke(ssq, Operations<A>.Pow(Operations<A>.Divide.Invoke(temp1, scale), 2));
                     }
-                    temp1 = Operations<T>.Abs(x[ix].Im);
-                    if (Operations<T>.GreaterThan.Invoke(temp1, Operations<T>.Zero) || O(temp1))
+                    temp1 = Operations<A>.Abs(x[ix].Im);
+                    if (Operations<A>.GreaterThan.Invoke(temp1, Operations<A>.Zero) || O(temp1))
                     {
-                        if (Operations<T>.LessThan.Invoke(scale, temp1))
+                        if (Operations<A>.LessThan.Invoke(scale, temp1))
                         {
-                            ssq = Operations<T>.Add.Invoke(Operations<T>.Multiply.Invoke(ssq, Operations<T>.Pow(
-                                Operations<T>.Divide.Invoke(scale, temp1), 2)), Operations<T>.FromInt32.Invoke(1));
+                            ssq = Operations<A>.Add.Invoke(Operations<A>.Multiply.Invoke(ssq, Operations<A>.Pow(
+                                Operations<A>.Divide.Invoke(scale, temp1), 2)), Operations<A>.FromInt32.Invoke(1));
                             scale = temp1;
                         }
                         else
-                            ssq = Operations<T>.Add.Invoke(ssq, Operations<T>.Pow(Operations<T>.Divide.Invoke(temp1, scale), 2));
+                            ssq = Operations<A>.Add.Invoke(ssq, Operations<A>.Pow(Operations<A>.Divide.Invoke(temp1, scale), 2));
                     }
                 }
         }
@@ -661,84 +661,84 @@ namespace Extreme
         /// <param name="A">The matrix.</param>
         /// <param name="work">Workspace of length at least <paramref name="m"/> for the infinity norm.</param>
         /// <returns>The value of the norm.</returns>
-        public static T O(MatrixNorm norm, int m, int n, Array2D<Complex<T>> A, Array1D<T> work)
+        public static A O(MatrixNorm norm, int m, int n, Array2D<Complex<A>> A, Array1D<A> work)
         {
-            T ret = Operations<T>.Zero;
+            A ret = Operations<A>.Zero;
             int i = 0, j = 0;
-            T sum = Operations<T>.Zero;
-            T scale = Operations<T>.Zero, value = Operations<T>.Zero;
-            T temp = Operations<T>.Zero;
+            A sum = Operations<A>.Zero;
+            A scale = Operations<A>.Zero, value = Operations<A>.Zero;
+            A temp = Operations<A>.Zero;
 
             int lda = A.LeadingDimension;
             // An empty matrix has norm zero for every norm type.
             if (Math.Min(m, n) == 0)
             {
-                value = Operations<T>.Zero;
+                value = Operations<A>.Zero;
             }
             else if (norm == MatrixNorm.Maximum)
             {
                 // Find the largest modulus.
-                value = Operations<T>.Zero;
+                value = Operations<A>.Zero;
                 for (j = 0; j < n; j++)
                 {
                     var acol = A.Column(j);
                     for (i = 0; i < m; i++)
                     {
-                        temp = Complex<T>.Abs(acol[i]);
-                        if (Operations<T>.LessThan.Invoke(value, temp) || O(temp)) value = temp;
+                        temp = Complex<A>.Abs(acol[i]);
+                        if (Operations<A>.LessThan.Invoke(value, temp) || O(temp)) value = temp;
                     }
                 }
             }
             else if (norm == MatrixNorm.OneNorm || norm == MatrixNorm.OneNorm)
             {
                 // Find the one norm as the largest column sum.
-                value = Operations<T>.Zero;
+                value = Operations<A>.Zero;
                 for (j = 0; j < n; j++)
                 {
                     var acol = A.Column(j);
-                    sum = Operations<T>.Zero;
+                    sum = Operations<A>.Zero;
                     for (i = 0; i < m; i++)
                     {
-                        sum = Operations<T>.Add.Invoke(sum, Complex<T>.Abs(acol[i]));
+                        sum = Operations<A>.Add.Invoke(sum, Complex<A>.Abs(acol[i]));
                     }
-                    if (Operations<T>.LessThan.Invoke(value, sum) || O(sum))
+                    if (Operations<A>.LessThan.Invoke(value, sum) || O(sum))
                         value = sum;
                 }
             }
             else if (norm == MatrixNorm.InfinityNorm)
             {
                 // Find the infinity norm as the largest row sum.
-                QQ.O<T>(m, Operations<T>.Zero, work);
+                QQ.O<A>(m, Operations<A>.Zero, work);
 
                 for (j = 0; j < n; j++)
                 {
                     var acol = A.Column(j);
                     for (i = 0; i < m; i++)
                     {
-                        work[i] = Operations<T>.Add.Invoke(work[i], Complex<T>.Abs(acol[i]));
+                        work[i] = Operations<A>.Add.Invoke(work[i], Complex<A>.Abs(acol[i]));
                     }
                 }
 
-                value = Operations<T>.Zero;
+                value = Operations<A>.Zero;
 
                 for (i = 0; i < m; i++)
                 {
                     temp = work[i];
-                    if (Operations<T>.LessThan.Invoke(value, temp) || O(temp)) value = temp;
+                    if (Operations<A>.LessThan.Invoke(value, temp) || O(temp)) value = temp;
                 }
             }
             else if (norm == MatrixNorm.FrobeniusNorm || norm == MatrixNorm.Frobenius)
             {
                 // Find the norm using a scaled sum of squares.
-                scale = Operations<T>.Zero;
-                sum = Operations<T>.One;
+                scale = Operations<A>.Zero;
+                sum = Operations<A>.One;
 
                 for (j = 0; j < n; j++)
                 {
-                    BO<T>.Z(m, (ArraySlice<Complex<T>>)A.Column(j), ref scale, ref sum);
+                    BO<A>.Z(m, (ArraySlice<Complex<A>>)A.Column(j), ref scale, ref sum);
                 }
 
-                value = Operations<T>.Multiply.Invoke(scale, Operations<T>.Sqrt(sum));
+                value = Operations<A>.Multiply.Invoke(scale, Operations<A>.Sqrt(sum));
             }
 
             ret = value;

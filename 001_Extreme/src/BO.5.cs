@@ -5,7 +5,7 @@ using Extreme.Mathematics.Generic;
 
 namespace Extreme
 {
-    internal partial class BO<T>
+    internal partial class BO<A>
     {
         /// <summary>
         /// Computes the inverse of a complex Hermitian indefinite matrix A using the 
@@ -23,14 +23,14 @@ namespace Extreme
         /// <param name="info">= 0:  successful exit.</param>
         /// <remarks>Reference: http://www.netlib.org/lapack/lapack-3.1.1/SRC/zhetri.f</remarks>
         public static void O(MatrixTriangle triangle, int n,
-            Array2D<Complex<T>> a, Array1D<int> ipiv, Array1D<Complex<T>> work, out int info)
+            Array2D<Complex<A>> a, Array1D<int> ipiv, Array1D<Complex<A>> work, out int info)
         {
             info = 0;
             bool upper;
 
-            T cak, cd, ct, p;
+            A cak, cd, ct, p;
             int i, k, kp, kstep;
-            Complex<T> temp;
+            Complex<A> temp;
             int lda = a.LeadingDimension;
 
             info = 0;
@@ -44,7 +44,7 @@ namespace Extreme
 
             if (info != 0)
             {
-                CoreImplementations<T>.Blas.XERBLA("ZHETRI", -info);
+                CoreImplementations<A>.Blas.XERBLA("ZHETRI", -info);
                 return;
             }
             // Argument errors are reported before this point, so n equal to zero returns with info
@@ -59,7 +59,7 @@ namespace Extreme
                     // Only 1x1 blocks are tested, since a zero diagonal in a 2x2 block does not
                     // make that block singular. The returned info is the one-based index of the
                     // zero pivot, and a is left unchanged.
-                    if ((ipiv[k - 1] > 0) && (a[k - 1, k - 1] == Complex<T>.Zero))
+                    if ((ipiv[k - 1] > 0) && (a[k - 1, k - 1] == Complex<A>.Zero))
                     {
                         info = k;
                         return;
@@ -71,7 +71,7 @@ namespace Extreme
                 // Check that the diagonal matrix D (overwritten by THETRF) is nonsingular.
                 for (k = 1; k <= n; k++)
                 {
-                    if ((ipiv[k - 1] > 0) && (a[k - 1, k - 1] == Complex<T>.Zero))
+                    if ((ipiv[k - 1] > 0) && (a[k - 1, k - 1] == Complex<A>.Zero))
                     {
                         info = k;
                         return;
@@ -97,7 +97,7 @@ namespace Extreme
                     {
                         // 1 x 1 diagonal block.
                         // Invert the diagonal block.
-                        a[k, k] = new Complex<T>(Operations<T>.Divide.Invoke(Operations<T>.One, a[k, k].Re));
+                        a[k, k] = new Complex<A>(Operations<A>.Divide.Invoke(Operations<A>.One, a[k, k].Re));
 
                         // Compute column k of the inverse.
                         if (k + 1 > 1)
@@ -105,15 +105,15 @@ namespace Extreme
                             // The old column is kept in work because the multiply below overwrites
                             // column k, and the diagonal correction still needs the old values for
                             // the dot product.
-                            CoreImplementations<T>.Blas.Copy(k, a.Column(k), work);
-                            CoreImplementations<T>.Blas.HermitianMultiplyAndAddInPlace(triangle, k,
-                                -Complex<T>.One, a, work,
-                                Complex<T>.Zero, a.Column(k));
+                            CoreImplementations<A>.Blas.Copy(k, a.Column(k), work);
+                            CoreImplementations<A>.Blas.HermitianMultiplyAndAddInPlace(triangle, k,
+                                -Complex<A>.One, a, work,
+                                Complex<A>.Zero, a.Column(k));
 
                             // Only the real part of the dot product is subtracted, so the diagonal
                             // of the Hermitian inverse stays real.
-                            a[k, k] = Operations<Complex<T>>.Subtract.Invoke(a[k, k],
-                                CoreImplementations<T>.Blas.ConjugateDotProduct(k, work, a.Column(k)).Re);
+                            a[k, k] = Operations<Complex<A>>.Subtract.Invoke(a[k, k],
+                                CoreImplementations<A>.Blas.ConjugateDotProduct(k, work, a.Column(k)).Re);
                         }
                         kstep = 1;
                     }
@@ -121,47 +121,47 @@ namespace Extreme
                     {
                         // 2 x 2 diagonal block.
                         // Invert the diagonal block.
-                        cak = Complex<T>.Abs(a[k, k + 1]);
+                        cak = Complex<A>.Abs(a[k, k + 1]);
                         // Dividing by |b| before multiplying keeps ct*cd near 1 in scale, which
                         // limits overflow and cancellation compared with forming a*c-|b|^2
                         // directly.
-                        ct = Operations<T>.Divide.Invoke(a[k, k].Re, cak);
-                        cd = Operations<T>.Divide.Invoke(a[k + 1, k + 1].Re, cak);
-                        temp = Operations<Complex<T>>.Divide.Invoke(a[k, k + 1], new Complex<T>(cak));
+                        ct = Operations<A>.Divide.Invoke(a[k, k].Re, cak);
+                        cd = Operations<A>.Divide.Invoke(a[k + 1, k + 1].Re, cak);
+                        temp = Operations<Complex<A>>.Divide.Invoke(a[k, k + 1], new Complex<A>(cak));
                         // The 2x2 block [[a,b],[conj b,c]] is inverted after scaling by |b|:
                         // ct=a/|b|, cd=c/|b|, so p = |b|*(ct*cd-1) = (a*c-|b|^2)/|b|, the
                         // determinant divided by |b|. Example: a=2, c=3, b=1 gives ct=2, cd=3,
                         // p=5, inverse diagonal 3/5 and 2/5, off-diagonal -1/5.
-                        p = Operations<T>.Multiply.Invoke(cak, Operations<T>.Subtract.Invoke(Operations<T>.Multiply.Invoke(ct, cd), Operations<T>.One));
-                        a[k, k] = new Complex<T>(Operations<T>.Divide.Invoke(cd, p));
-                        a[k + 1, k + 1] = new Complex<T>(Operations<T>.Divide.Invoke(ct, p));
-                        a[k, k + 1] = Operations<Complex<T>>.Negate.Invoke(Operations<Complex<T>>.Divide.Invoke(temp, new Complex<T>(p)));
+                        p = Operations<A>.Multiply.Invoke(cak, Operations<A>.Subtract.Invoke(Operations<A>.Multiply.Invoke(ct, cd), Operations<A>.One));
+                        a[k, k] = new Complex<A>(Operations<A>.Divide.Invoke(cd, p));
+                        a[k + 1, k + 1] = new Complex<A>(Operations<A>.Divide.Invoke(ct, p));
+                        a[k, k + 1] = Operations<Complex<A>>.Negate.Invoke(Operations<Complex<A>>.Divide.Invoke(temp, new Complex<A>(p)));
                         if (k + 1 > 1)
                         {
                             // Compute columns k and k+1 of the inverse.
-                            CoreImplementations<T>.Blas.Copy(k, a.Column(k), work);
-                            CoreImplementations<T>.Blas.HermitianMultiplyAndAddInPlace(triangle, k,
-                                -Complex<T>.One, a, work,
-                                Complex<T>.Zero, a.Column(k));
+                            CoreImplementations<A>.Blas.Copy(k, a.Column(k), work);
+                            CoreImplementations<A>.Blas.HermitianMultiplyAndAddInPlace(triangle, k,
+                                -Complex<A>.One, a, work,
+                                Complex<A>.Zero, a.Column(k));
 
-                            a[k, k] = Operations<Complex<T>>.Subtract.Invoke(a[k, k],
-                                CoreImplementations<T>.Blas.ConjugateDotProduct(k, work, a.Column(k)).Re);
+                            a[k, k] = Operations<Complex<A>>.Subtract.Invoke(a[k, k],
+                                CoreImplementations<A>.Blas.ConjugateDotProduct(k, work, a.Column(k)).Re);
 
                             // This uses column k after it has been updated but column k+1 before
                             // its own update; moving the update of column k+1 above this line
                             // would change the result.
-                            a[k, k + 1] = Operations<Complex<T>>.Subtract.Invoke(a[k, k + 1],
-                                CoreImplementations<T>.Blas.ConjugateDotProduct(k, a.Column(k), a.Column(k + 1)));
+                            a[k, k + 1] = Operations<Complex<A>>.Subtract.Invoke(a[k, k + 1],
+                                CoreImplementations<A>.Blas.ConjugateDotProduct(k, a.Column(k), a.Column(k + 1)));
 
                             // work is reused here, so the first column's diagonal correction must
                             // be finished before this copy.
-                            CoreImplementations<T>.Blas.Copy(k, a.Column(k + 1), work);
-                            CoreImplementations<T>.Blas.HermitianMultiplyAndAddInPlace(triangle, k,
-                                -Complex<T>.One, a, work,
-                                Complex<T>.Zero, a.Column(k + 1));
+                            CoreImplementations<A>.Blas.Copy(k, a.Column(k + 1), work);
+                            CoreImplementations<A>.Blas.HermitianMultiplyAndAddInPlace(triangle, k,
+                                -Complex<A>.One, a, work,
+                                Complex<A>.Zero, a.Column(k + 1));
 
-                            a[k + 1, k + 1] = Operations<Complex<T>>.Subtract.Invoke(a[k + 1, k + 1],
-                                CoreImplementations<T>.Blas.ConjugateDotProduct(k, work, a.Column(k + 1)).Re);
+                            a[k + 1, k + 1] = Operations<Complex<A>>.Subtract.Invoke(a[k + 1, k + 1],
+                                CoreImplementations<A>.Blas.ConjugateDotProduct(k, work, a.Column(k + 1)).Re);
                         }
                         kstep = 2;
                     }
@@ -173,19 +173,19 @@ namespace Extreme
                     if (kp != k)
                     {
                         // Interchange rows and columns k and kp in the leading submatrix a(1:k+1,1:k+1)
-                        CoreImplementations<T>.Blas.Swap(kp, a.Column(k), a.Column(kp));
+                        CoreImplementations<A>.Blas.Swap(kp, a.Column(k), a.Column(kp));
                         // Only the strip between kp and k is swapped element by element with
                         // conjugation, because the matching entries sit in a row on one side and a
                         // column on the other of the stored triangle.
                         for (i = kp + 1; i < k; i++)
                         {
-                            temp = Complex<T>.Conjugate(a[i, k]);
-                            a[i, k] = Complex<T>.Conjugate(a[kp, i]);
+                            temp = Complex<A>.Conjugate(a[i, k]);
+                            a[i, k] = Complex<A>.Conjugate(a[kp, i]);
                             a[kp, i] = temp;
                         }
                         // The (kp,k) entry stays in place under the swap but moves across the
                         // diagonal, so only its conjugate is needed.
-                        a[kp, k] = Complex<T>.Conjugate(a[kp, k]);
+                        a[kp, k] = Complex<A>.Conjugate(a[kp, k]);
                         temp = a[k, k];
                         a[k, k] = a[kp, kp];
                         a[kp, kp] = temp;
@@ -213,16 +213,16 @@ namespace Extreme
                     {
                         // 1 x 1 diagonal block.
                         // Invert the diagonal block.
-                        a[k, k] = new Complex<T>(Operations<T>.Divide.Invoke(Operations<T>.One, a[k, k].Re));
+                        a[k, k] = new Complex<A>(Operations<A>.Divide.Invoke(Operations<A>.One, a[k, k].Re));
 
                         // Compute column k of the inverse.
                         if (k + 1 < n)
                         {
-                            CoreImplementations<T>.Blas.Copy(n - k - 1, a.ColumnFrom(k + 1, k), work);
-                            CoreImplementations<T>.Blas.HermitianMultiplyAndAddInPlace(triangle, n - k - 1, -Complex<T>.One, a.From(k + 1, k + 1),
-                                work, Complex<T>.Zero, a.ColumnFrom(k + 1, k));
-                            a[k, k] = Operations<Complex<T>>.Subtract.Invoke(a[k, k],
-                                CoreImplementations<T>.Blas.ConjugateDotProduct(n - k - 1, work, a.ColumnFrom(k + 1, k)).Re);
+                            CoreImplementations<A>.Blas.Copy(n - k - 1, a.ColumnFrom(k + 1, k), work);
+                            CoreImplementations<A>.Blas.HermitianMultiplyAndAddInPlace(triangle, n - k - 1, -Complex<A>.One, a.From(k + 1, k + 1),
+                                work, Complex<A>.Zero, a.ColumnFrom(k + 1, k));
+                            a[k, k] = Operations<Complex<A>>.Subtract.Invoke(a[k, k],
+                                CoreImplementations<A>.Blas.ConjugateDotProduct(n - k - 1, work, a.ColumnFrom(k + 1, k)).Re);
                         }
                         kstep = 1;
 
@@ -231,34 +231,34 @@ namespace Extreme
                     {
                         // 2 x 2 diagonal block
                         // Invert the diagonal block.
-                        cak = Complex<T>.Abs(a[k, k - 1]);
+                        cak = Complex<A>.Abs(a[k, k - 1]);
                         // In the lower form the 2x2 block occupies rows k-1 and k, so k-1 plays
                         // the role that k plays in the upper form.
-                        ct = Operations<T>.Divide.Invoke(a[k - 1, k - 1].Re, cak);
-                        cd = Operations<T>.Divide.Invoke(a[k, k].Re, cak);
-                        temp = Operations<Complex<T>>.Divide.Invoke(a[k, k - 1], new Complex<T>(cak));
-                        p = Operations<T>.Multiply.Invoke(cak, Operations<T>.Subtract.Invoke(Operations<T>.Multiply.Invoke(ct, cd), Operations<T>.One));
-                        a[k - 1, k - 1] = new Complex<T>(Operations<T>.Divide.Invoke(cd, p));
-                        a[k, k] = new Complex<T>(Operations<T>.Divide.Invoke(ct, p));
-                        a[k, k - 1] = Operations<Complex<T>>.Negate.Invoke(Operations<Complex<T>>.Divide.Invoke(temp, new Complex<T>(p)));
+                        ct = Operations<A>.Divide.Invoke(a[k - 1, k - 1].Re, cak);
+                        cd = Operations<A>.Divide.Invoke(a[k, k].Re, cak);
+                        temp = Operations<Complex<A>>.Divide.Invoke(a[k, k - 1], new Complex<A>(cak));
+                        p = Operations<A>.Multiply.Invoke(cak, Operations<A>.Subtract.Invoke(Operations<A>.Multiply.Invoke(ct, cd), Operations<A>.One));
+                        a[k - 1, k - 1] = new Complex<A>(Operations<A>.Divide.Invoke(cd, p));
+                        a[k, k] = new Complex<A>(Operations<A>.Divide.Invoke(ct, p));
+                        a[k, k - 1] = Operations<Complex<A>>.Negate.Invoke(Operations<Complex<A>>.Divide.Invoke(temp, new Complex<A>(p)));
 
                         if (k + 1 < n)
                         {
                             // Compute columns k and k+1 of the inverse.
-                            CoreImplementations<T>.Blas.Copy(n - k - 1, a.ColumnFrom(k + 1, k), work);
-                            CoreImplementations<T>.Blas.HermitianMultiplyAndAddInPlace(triangle, n - k - 1, -Complex<T>.One, a.From(k + 1, k + 1),
-                                work, Complex<T>.Zero, a.ColumnFrom(k + 1, k));
-                            a[k, k] = Operations<Complex<T>>.Subtract.Invoke(a[k, k], CoreImplementations<T>.Blas.ConjugateDotProduct(n - k - 1,
+                            CoreImplementations<A>.Blas.Copy(n - k - 1, a.ColumnFrom(k + 1, k), work);
+                            CoreImplementations<A>.Blas.HermitianMultiplyAndAddInPlace(triangle, n - k - 1, -Complex<A>.One, a.From(k + 1, k + 1),
+                                work, Complex<A>.Zero, a.ColumnFrom(k + 1, k));
+                            a[k, k] = Operations<Complex<A>>.Subtract.Invoke(a[k, k], CoreImplementations<A>.Blas.ConjugateDotProduct(n - k - 1,
                                 work, a.ColumnFrom(k + 1, k)).Re);
                             // Column k has been updated here while column k-1 has not, matching
                             // the ordering rule of the upper form.
-                            a[k, k - 1] = Operations<Complex<T>>.Subtract.Invoke(a[k, k - 1],
-                                CoreImplementations<T>.Blas.ConjugateDotProduct(n - k - 1, a.ColumnFrom(k + 1, k), a.ColumnFrom(k + 1, k - 1)));
-                            CoreImplementations<T>.Blas.Copy(n - k - 1, a.ColumnFrom(k + 1, k - 1), work);
-                            CoreImplementations<T>.Blas.HermitianMultiplyAndAddInPlace(triangle, n - k - 1, -Complex<T>.One,
-                                a.From(k + 1, k + 1), work, Complex<T>.Zero, a.ColumnFrom(k + 1, k - 1));
-                            a[k - 1, k - 1] = Operations<Complex<T>>.Subtract.Invoke(a[k - 1, k - 1],
-                                CoreImplementations<T>.Blas.ConjugateDotProduct(n - k - 1, work, a.ColumnFrom(k + 1, k - 1)).Re);
+                            a[k, k - 1] = Operations<Complex<A>>.Subtract.Invoke(a[k, k - 1],
+                                CoreImplementations<A>.Blas.ConjugateDotProduct(n - k - 1, a.ColumnFrom(k + 1, k), a.ColumnFrom(k + 1, k - 1)));
+                            CoreImplementations<A>.Blas.Copy(n - k - 1, a.ColumnFrom(k + 1, k - 1), work);
+                            CoreImplementations<A>.Blas.HermitianMultiplyAndAddInPlace(triangle, n - k - 1, -Complex<A>.One,
+                                a.From(k + 1, k + 1), work, Complex<A>.Zero, a.ColumnFrom(k + 1, k - 1));
+                            a[k - 1, k - 1] = Operations<Complex<A>>.Subtract.Invoke(a[k - 1, k - 1],
+                                CoreImplementations<A>.Blas.ConjugateDotProduct(n - k - 1, work, a.ColumnFrom(k + 1, k - 1)).Re);
                         }
                         kstep = 2;
                     }
@@ -267,16 +267,16 @@ namespace Extreme
                     {
                         // Interchange rows and columns k and kp in the trailing submatrix a[k-1:n, k-1:n]
                         if (kp + 1 < n)
-                            CoreImplementations<T>.Blas.Swap(n - kp - 1, a.ColumnFrom(kp + 1, k), a.ColumnFrom(kp + 1, kp));
+                            CoreImplementations<A>.Blas.Swap(n - kp - 1, a.ColumnFrom(kp + 1, k), a.ColumnFrom(kp + 1, kp));
                         // Entries strictly between k and kp cross the diagonal when swapped, so
                         // they are conjugated one by one.
                         for (i = k + 1; i < kp; i++)
                         {
-                            temp = Complex<T>.Conjugate(a[i, k]);
-                            a[i, k] = Complex<T>.Conjugate(a[kp, i]);
+                            temp = Complex<A>.Conjugate(a[i, k]);
+                            a[i, k] = Complex<A>.Conjugate(a[kp, i]);
                             a[kp, i] = temp;
                         }
-                        a[kp, k] = Complex<T>.Conjugate(a[kp, k]);
+                        a[kp, k] = Complex<A>.Conjugate(a[kp, k]);
                         temp = a[k, k];
                         a[k, k] = a[kp, kp];
                         a[kp, kp] = temp;
@@ -310,13 +310,13 @@ namespace Extreme
         /// <param name="info">= 0:  successful exit.</param>
         /// <remarks>Reference: http://www.netlib.org/lapack/lapack-3.1.1/SRC/zhecon.f</remarks>
         public static void O(MatrixTriangle triangle, int n,
-            Array2D<Complex<T>> a, Array1D<int> ipiv, T anorm, out T rcond, Array1D<Complex<T>> work, out int info)
+            Array2D<Complex<A>> a, Array1D<int> ipiv, A anorm, out A rcond, Array1D<Complex<A>> work, out int info)
         {
-            rcond = Operations<T>.Zero;
+            rcond = Operations<A>.Zero;
             info = 0;
             bool upper;
             int i, kase;
-            T ainvnm = Operations<T>.Zero;
+            A ainvnm = Operations<A>.Zero;
             var isave = new Array1D<int>(3);
             int lda = a.LeadingDimension;
 
@@ -328,25 +328,25 @@ namespace Extreme
                 info = -2;
             else if (lda < System.Math.Max(1, n))
                 info = -4;
-            else if (Operations<T>.LessThan.Invoke(anorm, Operations<T>.Zero))
+            else if (Operations<A>.LessThan.Invoke(anorm, Operations<A>.Zero))
                 info = -6;
 
             if (info != 0)
             {
-                CoreImplementations<T>.Blas.XERBLA("ZHECON", -info);
+                CoreImplementations<A>.Blas.XERBLA("ZHECON", -info);
                 return;
             }
             // Quick return if possible
-            rcond = Operations<T>.Zero;
+            rcond = Operations<A>.Zero;
             // An empty matrix counts as perfectly conditioned, so rcond is set to 1.
             if (n == 0)
             {
-                rcond = Operations<T>.One;
+                rcond = Operations<A>.One;
                 return;
             }
             // A zero norm returns with rcond still 0 and info 0, which reads as singular rather
             // than as an argument error.
-            if (Operations<T>.LessThanOrEqual.Invoke(anorm, Operations<T>.Zero))
+            if (Operations<A>.LessThanOrEqual.Invoke(anorm, Operations<A>.Zero))
                 return;
             if (upper)
             {
@@ -355,7 +355,7 @@ namespace Extreme
                 {
                     // A zero 1x1 pivot means the matrix is exactly singular, so rcond stays 0 and
                     // info stays 0.
-                    if ((ipiv[i] > 0) && (a[i, i] == Complex<T>.Zero))
+                    if ((ipiv[i] > 0) && (a[i, i] == Complex<A>.Zero))
                         return;
                 }
             }
@@ -364,7 +364,7 @@ namespace Extreme
                 // Check that the diagonal matrix D is nonsingular.
                 for (i = 0; i < n; i++)
                 {
-                    if ((ipiv[i] > 0) && (a[i, i] == Complex<T>.Zero))
+                    if ((ipiv[i] > 0) && (a[i, i] == Complex<A>.Zero))
                         return;
                 }
             }
@@ -377,16 +377,16 @@ namespace Extreme
             // untouched.
             while (true)
             {
-                BO<T>.O(n, work.From(n), work, ref ainvnm, ref kase, isave);
+                BO<A>.O(n, work.From(n), work, ref ainvnm, ref kase, isave);
                 if (kase == 0)
                     break;
                 // Multiply by inv(L*D*L') or inv(U*D*U').
-                BO<T>.O(triangle, n, 1, a, ipiv, work.AsArray2DFrom(0, n), out info);
+                BO<A>.O(triangle, n, 1, a, ipiv, work.AsArray2DFrom(0, n), out info);
             }
 
             // Compute the estimate of the reciprocal condition number.
-            if (Operations<T>.NotEqualTo.Invoke(ainvnm, Operations<T>.Zero))
-                rcond = Operations<T>.Divide.Invoke(Operations<T>.Divide.Invoke(Operations<T>.One, ainvnm), anorm);
+            if (Operations<A>.NotEqualTo.Invoke(ainvnm, Operations<A>.Zero))
+                rcond = Operations<A>.Divide.Invoke(Operations<A>.Divide.Invoke(Operations<A>.One, ainvnm), anorm);
         }
 
         /// <summary>
@@ -420,13 +420,13 @@ namespace Extreme
         /// <param name="info">= 0:  successful exit.
         ///         &lt; 0:  if INFO = -i, the i-th argument had an illegal value.</param>
         /// <remarks>Reference: http://www.netlib.org/lapack/single/zhetd2.f</remarks>
-        public static void O(MatrixTriangle triangle, int n, Array2D<Complex<T>> a,
-            Array1D<T> d, Array1D<T> e, Array1D<Complex<T>> tau, out int info)
+        public static void O(MatrixTriangle triangle, int n, Array2D<Complex<A>> a,
+            Array1D<A> d, Array1D<A> e, Array1D<Complex<A>> tau, out int info)
         {
             info = 0;
             var upper = triangle == MatrixTriangle.Upper;
             int i;
-            Complex<T> alpha, taui;
+            Complex<A> alpha, taui;
 
             info = 0;
             if (!upper && triangle != MatrixTriangle.Lower)
@@ -437,7 +437,7 @@ namespace Extreme
                 info = -4;
             if (info != 0)
             {
-                CoreImplementations<T>.Blas.XERBLA("ZHETD2", -info);
+                CoreImplementations<A>.Blas.XERBLA("ZHETD2", -info);
                 return;
             }
             // Quick return if possible
@@ -446,7 +446,7 @@ namespace Extreme
             if (upper)
             {
                 // Reduce the upper triangle of A
-                a[n - 1, n - 1] = new Complex<T>(a[n - 1, n - 1].Re);
+                a[n - 1, n - 1] = new Complex<A>(a[n - 1, n - 1].Re);
                 for (i = n - 2; i >= 0; i--)
                 {
                     // Generate elementary reflector H(i) = I - tau * v * v' to annihilate a(1:i-1,i+1)
@@ -454,27 +454,27 @@ namespace Extreme
                     // The reflector acts on the first i+1 entries of column i+1. On return alpha
                     // holds the real value that becomes the superdiagonal entry, and the reflector
                     // vector overwrites the column.
-                    BO<T>.V(i + 1, ref alpha, a.Column(i + 1), out taui);
+                    BO<A>.V(i + 1, ref alpha, a.Column(i + 1), out taui);
                     e[i] = alpha.Re;
-                    if (taui != Complex<T>.Zero)
+                    if (taui != Complex<A>.Zero)
                     {
                         // Apply H(i) from both sides to A(1:i,1:i)
-                        a[i, i + 1] = Complex<T>.One;
+                        a[i, i + 1] = Complex<A>.One;
                         // Compute  X := tau * A * conjg(v) storing x in TAU(1:i)
-                        CoreImplementations<T>.Blas.HermitianMultiplyAndAddInPlace(triangle, i + 1, taui, a, a.Column(i + 1),
-                            Complex<T>.Zero, tau);
+                        CoreImplementations<A>.Blas.HermitianMultiplyAndAddInPlace(triangle, i + 1, taui, a, a.Column(i + 1),
+                            Complex<A>.Zero, tau);
                         // Compute  W := x - 1/2 * tau * (x'*v) * v
-                        alpha = Operations<Complex<T>>.Negate.Invoke(Operations<Complex<T>>.Multiply.Invoke(
-                            Operations<Complex<T>>.Multiply.Invoke(new Complex<T>(Operations<T>.FromDouble.Invoke(0.5), Operations<T>.Zero), taui),
-                            CoreImplementations<T>.Blas.ConjugateDotProduct(i + 1, tau, a.Column(i + 1))));
-                        CoreImplementations<T>.Blas.MultiplyAndAddInPlace(i + 1, alpha, a.Column(i + 1), tau);
+                        alpha = Operations<Complex<A>>.Negate.Invoke(Operations<Complex<A>>.Multiply.Invoke(
+                            Operations<Complex<A>>.Multiply.Invoke(new Complex<A>(Operations<A>.FromDouble.Invoke(0.5), Operations<A>.Zero), taui),
+                            CoreImplementations<A>.Blas.ConjugateDotProduct(i + 1, tau, a.Column(i + 1))));
+                        CoreImplementations<A>.Blas.MultiplyAndAddInPlace(i + 1, alpha, a.Column(i + 1), tau);
                         // Apply the transformation as a rank-2 update:  A := A - v * w' - w * v'
-                        CoreImplementations<T>.Blas.HermitianRankUpdate(triangle, i + 1, -Complex<T>.One, a.Column(i + 1),
+                        CoreImplementations<A>.Blas.HermitianRankUpdate(triangle, i + 1, -Complex<A>.One, a.Column(i + 1),
                             tau, a);
                     }
                     else
-                        a[i, i] = new Complex<T>(a[i, i].Re);
-                    a[i, i + 1] = new Complex<T>(e[i]);
+                        a[i, i] = new Complex<A>(a[i, i].Re);
+                    a[i, i + 1] = new Complex<A>(e[i]);
                     // d[i+1] is read after the update, by which point that entry is final.
                     d[i + 1] = a[i + 1, i + 1].Re;
                     tau[i] = taui;
@@ -485,34 +485,34 @@ namespace Extreme
             else
             {
                 // Reduce the lower triangle of A
-                a[0, 0] = new Complex<T>(a[0, 0].Re);
+                a[0, 0] = new Complex<A>(a[0, 0].Re);
                 for (i = 0; i <= n - 2; i++)
                 {
                     // Generate elementary reflector H(i) = I - tau * v * v'  to annihilate A(i+2:n,i)
                     alpha = a[i + 1, i];
                     // The reflector vector begins two rows below the diagonal; the Min keeps the
                     // start index in range when i is the last step, where the vector is empty.
-                    BO<T>.V(n - i - 1, ref alpha,
+                    BO<A>.V(n - i - 1, ref alpha,
                         a.ColumnFrom(System.Math.Min(i + 3, n) - 1, i), out taui);
                     e[i] = alpha.Re;
-                    if (taui != Complex<T>.Zero)
+                    if (taui != Complex<A>.Zero)
                     {
                         // Apply H(i) from both sides to A(i+1:n,i+1:n)
-                        a[i + 1, i] = Complex<T>.One;
+                        a[i + 1, i] = Complex<A>.One;
                         // Compute  x := tau * A * conjg(v) storing y in TAU(i:n-1)
-                        CoreImplementations<T>.Blas.HermitianMultiplyAndAddInPlace(triangle, n - i - 1, taui, a.From(i + 1, i + 1),
-                            a.ColumnFrom(i + 1, i), Complex<T>.Zero, tau.From(i));
+                        CoreImplementations<A>.Blas.HermitianMultiplyAndAddInPlace(triangle, n - i - 1, taui, a.From(i + 1, i + 1),
+                            a.ColumnFrom(i + 1, i), Complex<A>.Zero, tau.From(i));
                         // Compute  w := x - 1/2 * tau * (x'*v) * v
-                        alpha = Operations<Complex<T>>.Negate.Invoke(Operations<Complex<T>>.Multiply.Invoke(
-                            Operations<Complex<T>>.Multiply.Invoke(new Complex<T>(Operations<T>.FromDouble.Invoke(0.5), Operations<T>.Zero), taui),
-                            CoreImplementations<T>.Blas.ConjugateDotProduct(n - i - 1, tau.From(i), a.ColumnFrom(i + 1, i))));
-                        CoreImplementations<T>.Blas.MultiplyAndAddInPlace(n - i - 1, alpha, a.ColumnFrom(i + 1, i), tau.From(i));
+                        alpha = Operations<Complex<A>>.Negate.Invoke(Operations<Complex<A>>.Multiply.Invoke(
+                            Operations<Complex<A>>.Multiply.Invoke(new Complex<A>(Operations<A>.FromDouble.Invoke(0.5), Operations<A>.Zero), taui),
+                            CoreImplementations<A>.Blas.ConjugateDotProduct(n - i - 1, tau.From(i), a.ColumnFrom(i + 1, i))));
+                        CoreImplementations<A>.Blas.MultiplyAndAddInPlace(n - i - 1, alpha, a.ColumnFrom(i + 1, i), tau.From(i));
                         // Apply the transformation as a rank-2 update: A := A - v * w' - w * v'
-                        CoreImplementations<T>.Blas.HermitianRankUpdate(triangle, n - i - 1, -Complex<T>.One, a.ColumnFrom(i + 1, i), tau.From(i), a.From(i + 1, i + 1));
+                        CoreImplementations<A>.Blas.HermitianRankUpdate(triangle, n - i - 1, -Complex<A>.One, a.ColumnFrom(i + 1, i), tau.From(i), a.From(i + 1, i + 1));
                     }
                     else
-                        a[i + 1, i + 1] = new Complex<T>(a[i + 1, i + 1].Re);
-                    a[i + 1, i] = new Complex<T>(e[i]);
+                        a[i + 1, i + 1] = new Complex<A>(a[i + 1, i + 1].Re);
+                    a[i + 1, i] = new Complex<A>(e[i]);
                     // d[i] is final here because later reflectors act only on rows and columns
                     // after i.
                     d[i] = a[i, i].Re;
