@@ -528,7 +528,7 @@ namespace Extreme
                     for (j = 0; j < n; j++)
                     {
                         column = a.Column(j);
-                        XN<A>.O(m, (Complex<A>)mul, (ArraySlice<Complex<A>>)column);
+                        BlasKernels<A>.Scale(m, (Complex<A>)mul, (ArraySlice<Complex<A>>)column);
                     }
                 }
                 else if (itype == 1)
@@ -537,7 +537,7 @@ namespace Extreme
                     for (j = 0; j < n; j++)
                     {
                         column = a.Column(j);
-                        XN<A>.O(m - j, (Complex<A>)mul, (ArraySlice<Complex<A>>)column.From(j));
+                        BlasKernels<A>.Scale(m - j, (Complex<A>)mul, (ArraySlice<Complex<A>>)column.From(j));
                     }
                 }
                 else if (itype == 2)
@@ -546,7 +546,7 @@ namespace Extreme
                     for (j = 0; j < n; j++)
                     {
                         column = a.Column(j);
-                        XN<A>.O(Math.Min(j + 1, m), (Complex<A>)mul, (ArraySlice<Complex<A>>)column);
+                        BlasKernels<A>.Scale(Math.Min(j + 1, m), (Complex<A>)mul, (ArraySlice<Complex<A>>)column);
                     }
                 }
                 else if (itype == 3)
@@ -555,7 +555,7 @@ namespace Extreme
                     for (j = 0; j < n; j++)
                     {
                         column = a.Column(j);
-                        XN<A>.O(Math.Min(j + 2, m), (Complex<A>)mul, (ArraySlice<Complex<A>>)column);
+                        BlasKernels<A>.Scale(Math.Min(j + 2, m), (Complex<A>)mul, (ArraySlice<Complex<A>>)column);
                     }
                 }
                 else if (itype == 4)
@@ -568,7 +568,7 @@ namespace Extreme
                         column = a.Column(j);
                         // In lower symmetric band storage, column j holds min(kl+1, n-j) entries
                         // starting at row 0.
-                        XN<A>.O(Math.Min(k3, k4 - j - 1), (Complex<A>)mul, (ArraySlice<Complex<A>>)column);
+                        BlasKernels<A>.Scale(Math.Min(k3, k4 - j - 1), (Complex<A>)mul, (ArraySlice<Complex<A>>)column);
                     }
                 }
                 else if (itype == 5)
@@ -581,7 +581,7 @@ namespace Extreme
                         column = a.Column(j);
                         // In upper symmetric band storage, column j starts at row max(ku-j, 0) and
                         // runs to row ku.
-                        XN<A>.O(k3 - Math.Max(k1 - j - 1, 1) + 1, (Complex<A>)mul,
+                        BlasKernels<A>.Scale(k3 - Math.Max(k1 - j - 1, 1) + 1, (Complex<A>)mul,
                             (ArraySlice<Complex<A>>)column.From(Math.Max(k1 - j - 1, 1) - 1));
                     }
                 }
@@ -597,7 +597,7 @@ namespace Extreme
                         column = a.Column(j);
                         // General band storage keeps kl extra rows at the top, so rows from
                         // max(kl+ku-j, kl) through min(2kl+ku, kl+ku+m-j-1) are scaled.
-                        XN<A>.O(Math.Min(k3, k4 - j - 1) - Math.Max(k1 - j - 1, k2) + 1, (Complex<A>)mul,
+                        BlasKernels<A>.Scale(Math.Min(k3, k4 - j - 1) - Math.Max(k1 - j - 1, k2) + 1, (Complex<A>)mul,
                             (ArraySlice<Complex<A>>)column.From(Math.Max(k1 - j - 1, k2) - 1));
                     }
                 }

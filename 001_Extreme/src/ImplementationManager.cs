@@ -176,6 +176,26 @@ namespace Extreme
         }
 
         /// <summary>
+        /// Gets whether any implementation is installed.
+        /// </summary>
+        public static bool IsImplemented
+        {
+            get
+            {
+                EnsureInitialized();
+                return implementations.Count > 0;
+            }
+        }
+
+        /// <summary>
+        /// Gets whether a native implementation is installed.
+        /// </summary>
+        public static bool HasNativeImplementation
+        {
+            get { return NativeImplementation != null; }
+        }
+
+        /// <summary>
         /// Switches the implementation to the first managed implementation.
         /// </summary>
         public static void UseManaged()

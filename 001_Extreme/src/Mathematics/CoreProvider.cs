@@ -41,5 +41,13 @@ namespace Extreme.Mathematics {
         /// for the provider.
         /// </summary>
         public abstract FftProvider Fft { get; }
+
+        /// <summary>
+        /// Returns the implementations added to the provider followed by those it creates.
+        /// </summary>
+        public override System.Collections.Generic.IEnumerable<T> GetAllImplementations<T>() {
+            object[] created = { LinearAlgebraOperations, DecompositionOperations, ArrayFunctions, SparseBlas, Fft };
+            return System.Linq.Enumerable.Concat(base.GetAllImplementations<T>(), System.Linq.Enumerable.OfType<T>(created));
+        }
     }
 }

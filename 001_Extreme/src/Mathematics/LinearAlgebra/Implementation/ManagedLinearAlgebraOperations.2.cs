@@ -40,13 +40,13 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 		) {
 			// An empty system has nothing to solve; x is returned unchanged.
 			if (n == 0) return;
-			// Small problems, or calls made when no faster backend is present (ahj null), stay in
+			// Small problems, or calls made when no faster backend is present (m_implementation null), stay in
 			// managed code. The order has to be at least HB before dispatching is worth it.
-			if (n <= ahm.HB || ahj == null) {
-				ahl.TriangularSolveInPlace(
+			if (n <= dg.HB || m_implementation == null) {
+				SDOperations.TriangularSolveInPlace(
 					storageTriangle, transA, diag, n, a, x);
 			} else {
-				ahj.TriangularSolveInPlace(
+				m_implementation.TriangularSolveInPlace(
 					storageTriangle, transA, diag, n, a, x);
 			}
 		}
@@ -80,7 +80,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 				return;
 			}
 
-			ahl.SymmetricMultiplyAndAddInPlace(
+			SDOperations.SymmetricMultiplyAndAddInPlace(
 				storageTriangle, n, alpha, a, x, beta, y);
 		}
 
@@ -103,11 +103,11 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 			if (m == 0 || n == 0 || alpha == 0) return;
 			// The work is measured as the number of entries updated, m*n. For example, a 100 by 50
 			// update counts as 5000 against the threshold Z.
-			if (m * n <= ahm.Z || ahj == null) {
-				ahl.RankUpdate(
+			if (m * n <= dg.Z || m_implementation == null) {
+				SDOperations.RankUpdate(
 					m, n, alpha, x, y, a);
 			} else {
-				ahj.RankUpdate(m, n, alpha, x, y, a);
+				m_implementation.RankUpdate(m, n, alpha, x, y, a);
 			}
 		}
 
@@ -130,11 +130,11 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 			if (n == 0 || alpha == 0) return;
 			// The size is measured as n*n entries, compared with CB. Other thresholds decide the
 			// other operations.
-			if (n * n <= ahm.CB || ahj == null) {
-				ahl.SymmetricRankUpdate(
+			if (n * n <= dg.CB || m_implementation == null) {
+				SDOperations.SymmetricRankUpdate(
 					storageTriangle, n, alpha, x, a);
 			} else {
-				ahj.SymmetricRankUpdate(
+				m_implementation.SymmetricRankUpdate(
 					storageTriangle, n, alpha, x, a);
 			}
 		}
@@ -159,11 +159,11 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 			if (n == 0 || alpha == 0) return;
 			// The rank-2 update uses its own threshold DB, so changing CB does not move this
 			// cut-off.
-			if (n * n <= ahm.DB || ahj == null) {
-				ahl.SymmetricRankUpdate(
+			if (n * n <= dg.DB || m_implementation == null) {
+				SDOperations.SymmetricRankUpdate(
 					storageTriangle, n, alpha, x, y, a);
 			} else {
-				ahj.SymmetricRankUpdate(
+				m_implementation.SymmetricRankUpdate(
 					storageTriangle, n, alpha, x, y, a);
 			}
 		}
@@ -194,12 +194,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 
 			// There is no separate alpha-zero branch here, so beta scaling with alpha zero is left
 			// to whichever backend is chosen.
-			if ((ku + kl) * Math.Min(m, n) <= ahm.O ||
-				ahj == null) {
-				ahl.BandMultiplyAndAddInPlace(
+			if ((ku + kl) * Math.Min(m, n) <= dg.O ||
+				m_implementation == null) {
+				SDOperations.BandMultiplyAndAddInPlace(
 					transA, m, n, kl, ku, alpha, a, x, beta, y);
 			} else {
-				ahj.BandMultiplyAndAddInPlace(
+				m_implementation.BandMultiplyAndAddInPlace(
 					transA, m, n, kl, ku, alpha, a, x, beta, y);
 			}
 		}
@@ -233,13 +233,13 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 
 			// The symmetric band touches about 2k off-diagonal entries per row, hence 2*k*n. For
 			// example, n = 500 and k = 3 gives 3000.
-			if (2 * k * n <= ahm.AB ||
-				ahj == null) {
-				ahl.BandSymmetricMultiplyAndAddInPlace(
+			if (2 * k * n <= dg.AB ||
+				m_implementation == null) {
+				SDOperations.BandSymmetricMultiplyAndAddInPlace(
 					storageTriangle, n, k, alpha, a, x, beta, y
 				);
 			} else {
-				ahj.BandSymmetricMultiplyAndAddInPlace(
+				m_implementation.BandSymmetricMultiplyAndAddInPlace(
 					storageTriangle, n, k, alpha, a, x, beta, y
 				);
 			}
@@ -270,12 +270,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 			if (n == 0) return;
 			// Work grows as k*n. A diagonal-only matrix (k zero) always stays in managed code,
 			// since 0 is at most any nonnegative threshold.
-			if (k * n <= ahm.EB ||
-				ahj == null) {
-				ahl.BandTriangularMultiplyInPlace(
+			if (k * n <= dg.EB ||
+				m_implementation == null) {
+				SDOperations.BandTriangularMultiplyInPlace(
 					storageTriangle, transA, diag, n, k, a, x);
 			} else {
-				ahj.BandTriangularMultiplyInPlace(
+				m_implementation.BandTriangularMultiplyInPlace(
 					storageTriangle, transA, diag, n, k, a, x);
 			}
 		}
@@ -300,12 +300,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 			Array2D<Double> a, ArraySlice<Double> x
 		) {
 			if (n == 0) return;
-			if (k * n <= ahm.FB ||
-				ahj == null) {
-				ahl.BandTriangularSolveInPlace(
+			if (k * n <= dg.FB ||
+				m_implementation == null) {
+				SDOperations.BandTriangularSolveInPlace(
 					storageTriangle, transA, diag, n, k, a, x);
 			} else {
-				ahj.BandTriangularSolveInPlace(
+				m_implementation.BandTriangularSolveInPlace(
 					storageTriangle, transA, diag, n, k, a, x);
 			}
 		}
@@ -391,12 +391,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 			} else {
 				// Work is measured as m*n*k in 64-bit arithmetic so that large dimensions cannot
 				// overflow Int32. For example, 2000 cubed is 8e9, which exceeds Int32.MaxValue.
-				if (ReferenceEquals(ahj, null) ||
-					(Int64)m * n * k <= ahn.O) {
-					ahl.MultiplyAndAddInPlace(
+				if (ReferenceEquals(m_implementation, null) ||
+					(Int64)m * n * k <= dt.O) {
+					SDOperations.MultiplyAndAddInPlace(
 						transA, transB, m, n, k, alpha, a, b, beta, c);
 				} else {
-					ahj.MultiplyAndAddInPlace(
+					m_implementation.MultiplyAndAddInPlace(
 						transA, transB, m, n, k, alpha, a, b, beta, c);
 				}
 			}
@@ -433,12 +433,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 			} else {
 				// The cost estimate m*n*n is computed in 64 bits for the same overflow reason as
 				// the general product.
-				if (ReferenceEquals(ahj, null) ||
-					(Int64)m * n * n <= ahn.V) {
-					ahl.SymmetricMultiplyAndAddInPlace(
+				if (ReferenceEquals(m_implementation, null) ||
+					(Int64)m * n * n <= dt.V) {
+					SDOperations.SymmetricMultiplyAndAddInPlace(
 						side, storageTriangle, m, n, alpha, a, b, beta, c);
 				} else {
-					ahj.SymmetricMultiplyAndAddInPlace(
+					m_implementation.SymmetricMultiplyAndAddInPlace(
 						side, storageTriangle, m, n, alpha, a, b, beta, c);
 				}
 			}
@@ -476,12 +476,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 			if (alpha == 0) {
 				ScaleMatrix(m, n, alpha, b);
 			} else {
-				if (ReferenceEquals(ahj, null) ||
-					(Int64)m * n * n <= ahn.Z) {
-					ahl.TriangularMultiplyInPlace(
+				if (ReferenceEquals(m_implementation, null) ||
+					(Int64)m * n * n <= dt.Z) {
+					SDOperations.TriangularMultiplyInPlace(
 						side, storageTriangle, transA, diag, m, n, alpha, a, b);
 				} else {
-					ahj.TriangularMultiplyInPlace(
+					m_implementation.TriangularMultiplyInPlace(
 						side, storageTriangle, transA, diag, m, n, alpha, a, b);
 				}
 			}
@@ -519,12 +519,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 			if (alpha == 0) {
 				ScaleMatrix(m, n, alpha, b);
 			} else {
-				if (ReferenceEquals(ahj, null) ||
-					(Int64)m * n * n <= ahn.AB) {
-					ahl.TriangularSolveInPlace(
+				if (ReferenceEquals(m_implementation, null) ||
+					(Int64)m * n * n <= dt.AB) {
+					SDOperations.TriangularSolveInPlace(
 						side, storageTriangle, transA, diag, m, n, alpha, a, b);
 				} else {
-					ahj.TriangularSolveInPlace(
+					m_implementation.TriangularSolveInPlace(
 						side, storageTriangle, transA, diag, m, n, alpha, a, b);
 				}
 			}
@@ -563,12 +563,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 				return;
 			}
 
-			if (ReferenceEquals(ahj, null) ||
-				(Int64)n * n * k <= ahn.BB) {
-				ahl.SymmetricRankUpdate(
+			if (ReferenceEquals(m_implementation, null) ||
+				(Int64)n * n * k <= dt.BB) {
+				SDOperations.SymmetricRankUpdate(
 					storageTriangle, trans, n, k, alpha, a, beta, c);
 			} else {
-				ahj.SymmetricRankUpdate(
+				m_implementation.SymmetricRankUpdate(
 					storageTriangle, trans, n, k, alpha, a, beta, c);
 			}
 		}
@@ -612,13 +612,13 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 				return;
 			}
 			// The n*n*k product is widened to 64 bits before it is compared with the threshold.
-			if (ReferenceEquals(ahj, null) ||
-				(Int64)n * n * k <= ahn.CB) {
-				ahl.SymmetricRankUpdate(
+			if (ReferenceEquals(m_implementation, null) ||
+				(Int64)n * n * k <= dt.CB) {
+				SDOperations.SymmetricRankUpdate(
 					storageTriangle, trans, n, k,
 					alpha, a, b, beta, c);
 			} else {
-				ahj.SymmetricRankUpdate(
+				m_implementation.SymmetricRankUpdate(
 					storageTriangle, trans, n, k,
 					alpha, a, b, beta, c);
 			}

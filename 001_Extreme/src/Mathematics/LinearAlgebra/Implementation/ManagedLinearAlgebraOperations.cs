@@ -60,11 +60,11 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
     /// Each operation has its own size threshold. The native path is taken only when n is strictly
     /// greater than it.
     /// </summary>
-    private static SDNativeTransitionPoints sd = new SDNativeTransitionPoints(false);
-    internal static readonly SDGenericLinearAlgebraOperations SDOperations = new SDGenericLinearAlgebraOperations();
+    private static SQ sd = new SQ(false);
+    internal static readonly ManagedDoubleLinearAlgebraOperations SDOperations = new ManagedDoubleLinearAlgebraOperations();
 
-    private static DGTransitionPoints dg = new DGTransitionPoints(false);
-    private static DTTransitionPoints dt = new DTTransitionPoints(false);
+    private static TQ dg = new TQ(false);
+    private static UQ dt = new UQ(false);
     #endregion
 
     #region // Protected reimplementation of parent class properties
@@ -126,7 +126,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         return;
 
       // Native code for long vectors
-      if (m_implementation != null && n > sd.Scal)
+      if (m_implementation != null && n > sd.O)
         m_implementation.MultiplyInPlace(n, alpha, x);
 
       // Managed code for short vectors
@@ -142,7 +142,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         return;
 
       // Native code for long vectors
-      if (m_implementation != null && n > sd.Axpy)
+      if (m_implementation != null && n > sd.V)
         m_implementation.MultiplyAndAddInPlace(n, alpha, x, y);
 
       // Managed code for short vectors
@@ -154,7 +154,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
     public override double DotProduct(int n, ArraySlice<double> x, ArraySlice<double> y)
     {
       // Native code for long vectors
-      if (m_implementation != null && n > sd.Dot)
+      if (m_implementation != null && n > sd.Z)
         return m_implementation.DotProduct(n, x, y);
 
       // Managed code for short vectors
@@ -175,7 +175,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         return;
 
       // Native code for long vectors
-      if (m_implementation != null && n > sd.Swap)
+      if (m_implementation != null && n > sd.AB)
         m_implementation.Swap(n, x, y);
 
       // Managed code for short vectors
@@ -187,7 +187,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
     public override void Copy(int n, ArraySlice<double> x, ArraySlice<double> y)
     {
       // Native code for long vectors
-      if (m_implementation != null && n > sd.Copy)
+      if (m_implementation != null && n > sd.BB)
         m_implementation.Copy(n, x, y);
 
       // Managed code for short vectors
@@ -207,7 +207,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         return Math.Abs(x[0]);
 
       // Native code for long vectors
-      if (m_implementation != null && n > sd.Nrm2)
+      if (m_implementation != null && n > sd.CB)
         return m_implementation.TwoNorm(n, x);
 
       // Managed code for short vectors
@@ -223,7 +223,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         return 0.0;
 
       // Native code for long vectors
-      if (m_implementation != null && n > sd.Asum)
+      if (m_implementation != null && n > sd.DB)
         return m_implementation.OneNorm(n, x);
 
       // Managed code for short vectors
@@ -235,7 +235,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
     public override int AbsoluteMaxIndex(int n, ArraySlice<double> x)
     {
       // Native code for long vectors
-      if (m_implementation != null && n > sd.Iamax)
+      if (m_implementation != null && n > sd.EB)
         return m_implementation.AbsoluteMaxIndex(n, x);
 
       // Managed code for short vectors
@@ -300,7 +300,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         return;
 
       // Native code for long vectors
-      if (m_implementation != null && n > sd.Rot)
+      if (m_implementation != null && n > sd.FB)
         m_implementation.Rotate(n, x, y, c, s);
 
       // Managed code for short vectors
@@ -564,7 +564,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         throw new ArgumentNullException("param");
 
       // Native code for long vectors
-      if (m_implementation != null && n > sd.Rotm)
+      if (m_implementation != null && n > sd.GB)
         m_implementation.ApplyModifiedGivensRotation(n, x, y, param);
 
       // Managed code for short vectors
@@ -714,7 +714,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         return;
 
       // The threshold is compared against the element count m*n, not a single dimension.
-      if (m * n > dg.Gemv && m_implementation != null)
+      if (m * n > dg.V && m_implementation != null)
       {
         m_implementation.MultiplyAndAddInPlace(transA, m, n, alpha, a, x, beta, y);
         return;
@@ -726,7 +726,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         // alpha = 0, y is only scaled by beta, over m elements here and n elements in the
         // transposed case.
         if (alpha == 0.0)
-          DGOperations.MultiplyInPlace(m, beta, y);
+          BlasKernels<double>.Scale(m, beta, y);
         else if (alpha == One)
           DG.MultiplyAndAddInPlace(m, n, a, x, beta, y);
         else
@@ -736,7 +736,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
       else
       {
         if (alpha == 0.0)
-          DGOperations.MultiplyInPlace(n, beta, y);
+          BlasKernels<double>.Scale(n, beta, y);
         else if (alpha == One)
           DG.TransposeMultiplyAndAddInPlace(m, n, a, x, beta, y);
         else
@@ -752,7 +752,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
       if (n == 0)
         return;
 
-      if (n > dg.Trmv && m_implementation != null)
+      if (n > dg.BB && m_implementation != null)
       {
         m_implementation.TriangularMultiplyInPlace(storageTriangle, transA, diag, n, a, x);
         return;
@@ -808,7 +808,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         for (int i = 0; i < n; i++)
         {
           Array1D<double> ai = a.Column(i);
-          DGOperations.MultiplyAndAddInPlace(i, arrX, arrX[i], ai);
+          BlasKernels<double>.AddScaled(i, arrX, arrX[i], ai);
           arrX[i] = arrX[i] * ai[i];
         }
       }
@@ -817,7 +817,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         for (int i = 0; i < n; i++)
         {
           Array1D<double> ai = a.Column(i);
-          DGOperations.MultiplyAndAddInPlace(i, x, x[i], ai);
+          BlasKernels<double>.AddScaled(i, x, x[i], ai);
           x[i] = x[i] * ai[i];
         }
       }
@@ -833,12 +833,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         // i starts at 1 because the unit diagonal leaves x[0] alone. Only the entries above each
         // column's diagonal contribute.
         for (int i = 1; i < n; i++)
-          DGOperations.MultiplyAndAddInPlace(i, arrX, arrX[i], a.Column(i));
+          BlasKernels<double>.AddScaled(i, arrX, arrX[i], a.Column(i));
       }
       else
       {
         for (int i = 1; i < n; i++)
-          DGOperations.MultiplyAndAddInPlace(i, x, x[i], a.Column(i));
+          BlasKernels<double>.AddScaled(i, x, x[i], a.Column(i));
       }
     }
 
@@ -852,12 +852,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         // Going from the last row back, new x[k] needs only the original x[0..k], which is still
         // unwritten.
         for (int j = 1; j <= n; j++)
-          arrX[n - j] = DGOperations.DotProduct(n - j + 1, arrX, a.Column(n - j));
+          arrX[n - j] = BlasKernels<double>.Dot(n - j + 1, arrX, a.Column(n - j));
       }
       else
       {
         for (int j = 1; j <= n; j++)
-          x[n - j] = DGOperations.DotProduct(n - j + 1, x, a.Column(n - j));
+          x[n - j] = BlasKernels<double>.Dot(n - j + 1, x, a.Column(n - j));
       }
     }
 
@@ -869,12 +869,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
       {
         Array1D<double> arrX = new Array1D<double>(x.Values, x.Offset);
         for (int j = 1; j < n; j++)
-          arrX[n - j] = arrX[n - j] + DGOperations.DotProduct(n - j, arrX, a.Column(n - j));
+          arrX[n - j] = arrX[n - j] + BlasKernels<double>.Dot(n - j, arrX, a.Column(n - j));
       }
       else
       {
         for (int j = 1; j < n; j++)
-          x[n - j] = x[n - j] + DGOperations.DotProduct(n - j, x, a.Column(n - j));
+          x[n - j] = x[n - j] + BlasKernels<double>.Dot(n - j, x, a.Column(n - j));
       }
     }
 
@@ -891,7 +891,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         {
           int i = n - j;
           Array1D<double> ai = a.Column(i);
-          DGOperations.MultiplyAndAddInPlace(j - 1, arrX.From(i + 1), arrX[i], ai.From(i + 1));
+          BlasKernels<double>.AddScaled(j - 1, arrX.From(i + 1), arrX[i], ai.From(i + 1));
           arrX[i] = arrX[i] * ai[i];
         }
       }
@@ -901,7 +901,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         {
           int i = n - j;
           Array1D<double> ai = a.Column(i);
-          DGOperations.MultiplyAndAddInPlace(j - 1, x.From(i + 1), x[i], ai.From(i + 1));
+          BlasKernels<double>.AddScaled(j - 1, x.From(i + 1), x[i], ai.From(i + 1));
           x[i] = x[i] * ai[i];
         }
       }
@@ -919,7 +919,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         {
           int i = n - j;
           Array1D<double> ai = a.Column(i);
-          DGOperations.MultiplyAndAddInPlace(j - 1, arrX.From(i + 1), arrX[i], ai.From(i + 1));
+          BlasKernels<double>.AddScaled(j - 1, arrX.From(i + 1), arrX[i], ai.From(i + 1));
         }
       }
       else
@@ -928,7 +928,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         {
           int i = n - j;
           Array1D<double> ai = a.Column(i);
-          DGOperations.MultiplyAndAddInPlace(j - 1, x.From(i + 1), x[i], ai.From(i + 1));
+          BlasKernels<double>.AddScaled(j - 1, x.From(i + 1), x[i], ai.From(i + 1));
         }
       }
     }
@@ -942,12 +942,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         Array1D<double> arrX = new Array1D<double>(x.Values, x.Offset);
         // Going top down, x[j] uses x[j..n-1], which are still original values.
         for (int j = 0; j < n; j++)
-          arrX[j] = DGOperations.DotProduct(n - j, arrX.From(j), a.ColumnFrom(j, j));
+          arrX[j] = BlasKernels<double>.Dot(n - j, arrX.From(j), a.ColumnFrom(j, j));
       }
       else
       {
         for (int j = 0; j < n; j++)
-          x[j] = DGOperations.DotProduct(n - j, x.From(j), a.ColumnFrom(j, j));
+          x[j] = BlasKernels<double>.Dot(n - j, x.From(j), a.ColumnFrom(j, j));
       }
     }
 
@@ -959,12 +959,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
       {
         Array1D<double> arrX = new Array1D<double>(x.Values, x.Offset);
         for (int j = 0; j < n - 1; j++)
-          arrX[j] = arrX[j] + DGOperations.DotProduct(n - j - 1, arrX.From(j + 1), a.ColumnFrom(j + 1, j));
+          arrX[j] = arrX[j] + BlasKernels<double>.Dot(n - j - 1, arrX.From(j + 1), a.ColumnFrom(j + 1, j));
       }
       else
       {
         for (int j = 0; j < n - 1; j++)
-          x[j] = x[j] + DGOperations.DotProduct(n - j - 1, x.From(j + 1), a.ColumnFrom(j + 1, j));
+          x[j] = x[j] + BlasKernels<double>.Dot(n - j - 1, x.From(j + 1), a.ColumnFrom(j + 1, j));
       }
     }
     #endregion

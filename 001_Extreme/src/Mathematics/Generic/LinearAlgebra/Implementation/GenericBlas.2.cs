@@ -102,7 +102,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
             for (j = 0; j < n; j++)
             {
               cj = c.Column(j);
-              XN<Complex<T>>.O((j + 1), zero, cj);
+              BlasKernels<Complex<T>>.Fill((j + 1), zero, cj);
             }
           }
           else
@@ -110,7 +110,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
             for (j = 0; j < n; j++)
             {
               cj = c.Column(j);
-              XN<T>.O((j + 1), beta, cj);
+              BlasKernels<T>.Scale((j + 1), beta, cj);
             }
           }
         }
@@ -123,7 +123,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
             for (j = 0; j < n; j++)
             {
               cj = c.Column(j);
-              XN<Complex<T>>.O((n - j), zero, cj.From(j));
+              BlasKernels<Complex<T>>.Fill((n - j), zero, cj.From(j));
             }
           }
           else
@@ -131,7 +131,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
             for (j = 0; j < n; j++)
             {
               cj = c.Column(j);
-              XN<T>.O((n - j), beta, cj.From(j));
+              BlasKernels<T>.Scale((n - j), beta, cj.From(j));
             }
           }
         }
@@ -150,11 +150,11 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
             // multiplying it.
             if (Equals(beta, zero))
             {
-              XN<Complex<T>>.O((j + 1), zero, cj);
+              BlasKernels<Complex<T>>.Fill((j + 1), zero, cj);
             }
             else if (!Equals(beta, one))
             {
-              XN<T>.O((j + 1), beta, cj);
+              BlasKernels<T>.Scale((j + 1), beta, cj);
             }
             for (l = 0; l < k; l++)
             {
@@ -162,7 +162,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
               if (!Equals(conjSlice[l], zero))
               {
                 temp = Operations<Complex<T>>.Multiply(alpha, conjSlice[l]);
-                XN<T>.O((j + 1),
+                BlasKernels<T>.AddScaled((j + 1),
                        cj,
                        temp,
                        aj4);
@@ -178,11 +178,11 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
             var conjSlice = a.Row(j);
             if (Equals(beta, zero))
             {
-              XN<Complex<T>>.O((n - j), zero, cj.From(j));
+              BlasKernels<Complex<T>>.Fill((n - j), zero, cj.From(j));
             }
             else if (!Equals(beta, one))
             {
-              XN<T>.O((n - j), beta, cj.From(j));
+              BlasKernels<T>.Scale((n - j), beta, cj.From(j));
             }
             for (l = 0; l < k; l++)
             {
@@ -190,7 +190,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
               if (!Equals(conjSlice[l], zero))
               {
                 temp = Operations<Complex<T>>.Multiply(alpha, conjSlice[l]);
-                XN<T>.O((n - j), cj.From(j), temp,
+                BlasKernels<T>.AddScaled((n - j), cj.From(j), temp,
                         aj5.From(j));
               }
             }
@@ -211,7 +211,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
             {
               temp = zero;
               Array1D<Complex<T>> ajSlice = a.Column(jl);
-              temp = Operations<Complex<T>>.Add(temp, XN<T>.O(k, ajSlice, aj6));
+              temp = Operations<Complex<T>>.Add(temp, BlasKernels<T>.Dot(k, ajSlice, aj6));
               if (Equals(beta, zero))
                 cj[jl] = Operations<Complex<T>>.Multiply(alpha, temp);
               else cj[jl] =
@@ -230,7 +230,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
             {
               temp = zero;
               Array1D<Complex<T>> ajSlice = a.Column(jl);
-              temp = Operations<Complex<T>>.Add(temp, XN<T>.O(k, ajSlice, aj6));
+              temp = Operations<Complex<T>>.Add(temp, BlasKernels<T>.Dot(k, ajSlice, aj6));
               if (Equals(beta, zero))
                 cj[jl] = Operations<Complex<T>>.Multiply(alpha, temp);
               else cj[jl] =

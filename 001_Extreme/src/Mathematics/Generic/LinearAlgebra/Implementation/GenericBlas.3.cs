@@ -589,7 +589,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                 for (j = 0; j < n; j++)
                 {
                     Array1D<Complex<T>> B_j = b.Column(j);
-                    BlasKernel<Complex<T>>.Scale(m, Complex<T>.Zero, B_j);
+                    BlasKernels<Complex<T>>.Scale(m, Complex<T>.Zero, B_j);
                 }
                 return;
             }
@@ -620,7 +620,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                                     // The column of A above the diagonal is added into the rows of
                                     // B above k before B[k] is overwritten. Row k is updated last,
                                     // because rows below k have not been processed yet.
-                                    BlasKernel<T>.Axpy(k, B_j, temp, A_k);
+                                    BlasKernels<T>.AddScaled(k, B_j, temp, A_k);
                                     if (nounit)
                                     {
                                         temp =
@@ -656,7 +656,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                                         B_j[k] = Operations<Complex<T>>.Multiply(B_j[k], a[k, k]);
                                     }
 
-                                    BlasKernel<T>.Axpy(m - k - 1, B_j.From(k + 1), temp, A_k.From(k + 1));
+                                    BlasKernels<T>.AddScaled(m - k - 1, B_j.From(k + 1), temp, A_k.From(k + 1));
                                 }
                             }
                         }
@@ -688,7 +688,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                                     // with B's first i rows gives the off-diagonal part of row i
                                     // of the transposed product.
                                     temp = Operations<Complex<T>>.Add(temp,
-                                                                      BlasKernel<T>.Dot(i, A_i, B_j));
+                                                                      BlasKernels<T>.Dot(i, A_i, B_j));
                                     k = i;
                                 }
                                 else
@@ -699,7 +699,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                                     }
 
                                     temp = Operations<Complex<T>>.Add(temp,
-                                                                      BlasKernel<T>.ConjugateDot(i, A_i, B_j));
+                                                                      BlasKernels<T>.ConjugateDot(i, A_i, B_j));
                                     k = i;
                                 }
                                 // Alpha is applied once, after the diagonal and off-diagonal terms
@@ -727,7 +727,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                                     }
 
                                     temp = Operations<Complex<T>>.Add(temp,
-                                                                      BlasKernel<T>.Dot(m - i - 1, A_i.From(i + 1), B_j.From(i + 1)));
+                                                                      BlasKernels<T>.Dot(m - i - 1, A_i.From(i + 1), B_j.From(i + 1)));
                                     k = m;
                                 }
                                 else
@@ -738,7 +738,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                                     }
 
                                     temp = Operations<Complex<T>>.Add(temp,
-                                                                      BlasKernel<T>.ConjugateDot(m - i - 1, A_i.From(i + 1), B_j.From(i + 1)));
+                                                                      BlasKernels<T>.ConjugateDot(m - i - 1, A_i.From(i + 1), B_j.From(i + 1)));
                                     k = m;
                                 }
                                 B_j[i] = Operations<Complex<T>>.Multiply(alpha, temp);
@@ -773,14 +773,14 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                             // Column j is first scaled by its diagonal term. The loop below then
                             // adds in the contributions of the earlier columns, which are still
                             // unmodified.
-                            BlasKernel<T>.Scale(m, temp, B_j);
+                            BlasKernels<T>.Scale(m, temp, B_j);
                             for (i = 0; i < ((j + 1) - 1); i++)
                             {
                                 Array1D<Complex<T>> B_i = b.Column(i);
                                 if (!(Operations<Complex<T>>.Equals(A_j[i], Complex<T>.Zero)))
                                 {
                                     temp = Operations<Complex<T>>.Multiply(alpha, A_j[i]);
-                                    BlasKernel<T>.Axpy(m, B_j, temp, B_i);
+                                    BlasKernels<T>.AddScaled(m, B_j, temp, B_i);
                                 }
                             }
                         }
@@ -799,14 +799,14 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                                 temp = Operations<Complex<T>>.Multiply(temp, a[j, j]);
                             }
 
-                            BlasKernel<T>.Scale(m, temp, B_j);
+                            BlasKernels<T>.Scale(m, temp, B_j);
                             for (i = j + 1; i < n; i++)
                             {
                                 Array1D<Complex<T>> B_i = b.Column(i);
                                 if (!(Operations<Complex<T>>.Equals(A_j[i], Complex<T>.Zero)))
                                 {
                                     temp = Operations<Complex<T>>.Multiply(alpha, A_j[i]);
-                                    BlasKernel<T>.Axpy(m, B_j, temp, B_i);
+                                    BlasKernels<T>.AddScaled(m, B_j, temp, B_i);
                                 }
                             }
                         }
@@ -843,7 +843,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                                         temp = Operations<Complex<T>>.ConjugateMultiply(A_k[j], alpha);
                                     }
 
-                                    BlasKernel<T>.Axpy(m, B_j, temp, B_k);
+                                    BlasKernels<T>.AddScaled(m, B_j, temp, B_k);
                                 }
                             }
                             temp = alpha;
@@ -863,7 +863,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                             // scaling pass is skipped.
                             if (!(Operations<Complex<T>>.Equals(temp, Complex<T>.One)))
                             {
-                                BlasKernel<T>.Scale(m, temp, B_k);
+                                BlasKernels<T>.Scale(m, temp, B_k);
                             }
                         }
                     }
@@ -890,7 +890,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                                         temp = Operations<Complex<T>>.ConjugateMultiply(A_k[j], alpha);
                                     }
 
-                                    BlasKernel<T>.Axpy(m, B_j, temp, B_k);
+                                    BlasKernels<T>.AddScaled(m, B_j, temp, B_k);
                                 }
                             }
                             temp = alpha;
@@ -908,7 +908,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 
                             if (!(Operations<Complex<T>>.Equals(temp, Complex<T>.One)))
                             {
-                                BlasKernel<T>.Scale(m, temp, B_k);
+                                BlasKernels<T>.Scale(m, temp, B_k);
                             }
                         }
                     }

@@ -118,7 +118,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                             if (!(array[j] == Complex<T>.Zero))
                             {
                                 temp = array[j];
-                                XN<T>.O(j, x, temp, column);
+                                BlasKernels<T>.AddScaled(j, x, temp, column);
                                 if (nounit) array[j] = Complex<T>.Multiply(array[j], a[j, j]);
                             }
                         }
@@ -294,13 +294,13 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                             if (noconj)
                             {
                                 if (nounit) temp = Complex<T>.Multiply(temp, a[j, j]);
-                                temp = Complex<T>.Add(temp, XN<T>.O((n - j - 1), column.From(j+1), x.From(j+1)));
+                                temp = Complex<T>.Add(temp, BlasKernels<T>.Dot((n - j - 1), column.From(j+1), x.From(j+1)));
                                 i = n;
                             }
                             else
                             {
                                 if (nounit) temp = Complex<T>.ConjugateMultiply(a[j, j], temp);
-                                temp = Complex<T>.Add(temp, XN<T>.V((n - j - 1), column.From(j+1), x.From(j+1)));
+                                temp = Complex<T>.Add(temp, BlasKernels<T>.ConjugateDot((n - j - 1), column.From(j+1), x.From(j+1)));
                                 i = n;
                             }
                             array[j] = temp;
@@ -447,7 +447,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                 for (j = 0; j < n; j++)
                 {
                     column = b.Column(j);
-                    XN<Complex<T>>.O(m, Complex<T>.Zero, column);
+                    BlasKernels<Complex<T>>.Fill(m, Complex<T>.Zero, column);
                     i = m;
                 }
                 return;
@@ -472,7 +472,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                             // The solve is linear, so this gives alpha*inv(A)*b.
                             if ((!(alpha == Complex<T>.One)))
                             {
-                                XN<T>.O(m, alpha, bColumnI);
+                                BlasKernels<T>.Scale(m, alpha, bColumnI);
                                 i = m;
                             }
                             // Back substitution. Row k is final once the rows below it are done,
@@ -488,7 +488,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                                     // division.
                                     if (nounit)
                                         bColumnI[k] = Complex<T>.Divide(bColumnI[k], a[k, k]);
-                                    XN<T>.O(k, bColumnI, Complex<T>.Negate(bColumnI[k]), column);
+                                    BlasKernels<T>.AddScaled(k, bColumnI, Complex<T>.Negate(bColumnI[k]), column);
                                     i = k;
                                 }
                             }
@@ -502,7 +502,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                             bColumnI = b.Column(j);
                             if ((!(alpha == Complex<T>.One)))
                             {
-                                XN<T>.O(m, alpha, bColumnI);
+                                BlasKernels<T>.Scale(m, alpha, bColumnI);
                                 i = m;
                             }
                             // Forward substitution for lower A. Each solved b[k] is eliminated
@@ -514,7 +514,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                                 {
                                     if (nounit)
                                         bColumnI[k] = Complex<T>.Divide(bColumnI[k], a[k, k]);
-                                    XN<T>.O((m - k - 1), bColumnI.From(k + 1), Complex<T>.Negate(bColumnI[k]), column.From(k + 1));
+                                    BlasKernels<T>.AddScaled((m - k - 1), bColumnI.From(k + 1), Complex<T>.Negate(bColumnI[k]), column.From(k + 1));
                                     i = m;
                                 }
                             }
@@ -543,13 +543,13 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                                 temp = Complex<T>.Multiply(alpha, bColumnI[i]);
                                 if (noconj)
                                 {
-                                    temp = Complex<T>.Subtract(temp, XN<T>.O(i, column, bColumnI));
+                                    temp = Complex<T>.Subtract(temp, BlasKernels<T>.Dot(i, column, bColumnI));
                                     k = i;
                                     if (nounit) temp = Complex<T>.Divide(temp, a[i, i]);
                                 }
                                 else
                                 {
-                                    temp = Complex<T>.Subtract(temp, XN<T>.V(i, column, bColumnI));
+                                    temp = Complex<T>.Subtract(temp, BlasKernels<T>.ConjugateDot(i, column, bColumnI));
                                     k = i;
                                     // The conjugate-transpose solve divides by the conjugated
                                     // diagonal entry, to match conjg(A').
@@ -572,13 +572,13 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                                 temp = Complex<T>.Multiply(alpha, bColumnI[i]);
                                 if (noconj)
                                 {
-                                    temp = Complex<T>.Subtract(temp, XN<T>.O((m - i - 1), column.From(i+1), bColumnI.From(i+1)));
+                                    temp = Complex<T>.Subtract(temp, BlasKernels<T>.Dot((m - i - 1), column.From(i+1), bColumnI.From(i+1)));
                                     k = m;
                                     if (nounit) temp = Complex<T>.Divide(temp, a[i, i]);
                                 }
                                 else
                                 {
-                                    temp = Complex<T>.Subtract(temp, XN<T>.V((m - i - 1), column.From(i+1), bColumnI.From(i+1)));
+                                    temp = Complex<T>.Subtract(temp, BlasKernels<T>.ConjugateDot((m - i - 1), column.From(i+1), bColumnI.From(i+1)));
                                     k = m;
                                     if (nounit) temp = Complex<T>.Divide(temp, Complex<T>.Conjugate(a[i, i]));
                                 }
@@ -605,7 +605,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                             column = a.Column(j);
                             if (!object.Equals(alpha, Complex<T>.One))
                             {
-                                XN<T>.O(m, alpha, bColumnI);
+                                BlasKernels<T>.Scale(m, alpha, bColumnI);
                                 i = m;
                             }
                             for (k = 0; k < j; k++)
@@ -615,7 +615,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                                 // update is skipped.
                                 if (!(column[k] == Complex<T>.Zero))
                                 {
-                                    XN<T>.O(m, bColumnI, Complex<T>.Negate(column[k]), column2);
+                                    BlasKernels<T>.AddScaled(m, bColumnI, Complex<T>.Negate(column[k]), column2);
                                     i = m;
                                 }
                             }
@@ -626,7 +626,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                                 // multiply all m entries. This costs one division per column
                                 // instead of m.
                                 temp = Complex<T>.Divide(Complex<T>.One, a[j, j]);
-                                XN<T>.O(m, temp, bColumnI);
+                                BlasKernels<T>.Scale(m, temp, bColumnI);
                                 i = m;
                             }
                         }
@@ -641,7 +641,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                             column = a.Column(j);
                             if (!(object.Equals(alpha, Complex<T>.One)))
                             {
-                                XN<T>.O(m, alpha, bColumnI);
+                                BlasKernels<T>.Scale(m, alpha, bColumnI);
                                 i = m;
                             }
                             for (k = j + 1; k < n; k++)
@@ -649,14 +649,14 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                                 column2 = b.Column(k);
                                 if (!(column[k] == Complex<T>.Zero))
                                 {
-                                    XN<T>.O(m, bColumnI, Complex<T>.Negate(column[k]), column2);
+                                    BlasKernels<T>.AddScaled(m, bColumnI, Complex<T>.Negate(column[k]), column2);
                                     i = m;
                                 }
                             }
                             if (nounit)
                             {
                                 temp = Complex<T>.Divide(Complex<T>.One, a[j, j]);
-                                XN<T>.O(m, temp, bColumnI);
+                                BlasKernels<T>.Scale(m, temp, bColumnI);
                                 i = m;
                             }
                         }
@@ -682,7 +682,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                                     temp = Complex<T>.Divide(Complex<T>.One, a[k, k]);
                                 else
                                     temp = Complex<T>.Divide(Complex<T>.One, Complex<T>.Conjugate(a[k, k]));
-                                XN<T>.O(m, temp, bColumnI);
+                                BlasKernels<T>.Scale(m, temp, bColumnI);
                                 i = m;
                             }
                             for (j = 0; j < k; j++)
@@ -694,7 +694,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                                         temp = column2[j];
                                     else
                                         temp = Complex<T>.Conjugate(column2[j]);
-                                    XN<T>.O(m, column, Complex<T>.Negate(temp),bColumnI);
+                                    BlasKernels<T>.AddScaled(m, column, Complex<T>.Negate(temp),bColumnI);
                                     i = m;
 
                                 }
@@ -704,7 +704,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                             // column receives alpha exactly once, in its own step.
                             if (!(object.Equals(alpha, Complex<T>.One)))
                             {
-                                XN<T>.O(m, alpha, bColumnI);
+                                BlasKernels<T>.Scale(m, alpha, bColumnI);
                                 i = m;
                             }
                         }
@@ -725,7 +725,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                                     temp = Complex<T>.Divide(Complex<T>.One, Complex<T>.Conjugate(a[k, k]));
                                 // The diagonal scaling comes first, so the value eliminated from
                                 // the other columns is already divided by the diagonal.
-                                XN<T>.O(m, temp, bColumnI);
+                                BlasKernels<T>.Scale(m, temp, bColumnI);
                                 i = m;
                             }
                             for (j = k + 1; j < n; j++)
@@ -737,14 +737,14 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                                         temp = column2[j];
                                     else
                                         temp = Complex<T>.Conjugate(column2[j]);
-                                    XN<T>.O(m, column, Complex<T>.Negate(temp), bColumnI);
+                                    BlasKernels<T>.AddScaled(m, column, Complex<T>.Negate(temp), bColumnI);
                                     i = m;
 
                                 }
                             }
                             if (!(object.Equals(alpha, Complex<T>.One)))
                             {
-                                XN<T>.O(m, alpha, bColumnI);
+                                BlasKernels<T>.Scale(m, alpha, bColumnI);
                                 i = m;
                             }
                         }

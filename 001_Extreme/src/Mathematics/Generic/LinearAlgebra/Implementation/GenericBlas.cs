@@ -126,7 +126,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                         // The fill covers exactly m entries of each of the n columns.
                         var Cj = c.Column(j);
 
-                        VectorOperations<Complex<T>>.Fill(m, Complex<T>.Zero, Cj);
+                        BlasKernels<Complex<T>>.Fill(m, Complex<T>.Zero, Cj);
                     }
                 }
                 else
@@ -137,7 +137,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 
                         // Scaling by a nonzero beta other than one multiplies each of the m
                         // entries of the column in place.
-                        VectorOperations<T>.Scale(m, beta, Cj);
+                        BlasKernels<T>.Scale(m, beta, Cj);
                     }
                 }
 
@@ -162,11 +162,11 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                         // added. A beta of one leaves the column untouched.
                         if (object.Equals(beta, Complex<T>.Zero))
                         {
-                            VectorOperations<Complex<T>>.Fill(m, Complex<T>.Zero, Cj);
+                            BlasKernels<Complex<T>>.Fill(m, Complex<T>.Zero, Cj);
                         }
                         else if (!object.Equals(beta, Complex<T>.One))
                         {
-                            VectorOperations<T>.Scale(m, beta, Cj);
+                            BlasKernels<T>.Scale(m, beta, Cj);
                         }
 
                         for (l = 0; l < k; l++)
@@ -177,7 +177,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                             if (!object.Equals(Bj[l], Complex<T>.Zero))
                             {
                                 temp = Operations<Complex<T>>.Multiply(alpha, Bj[l]);
-                                VectorOperations<T>.AddScaled(m, Cj, temp, Al);
+                                BlasKernels<T>.AddScaled(m, Cj, temp, Al);
                             }
                         }
                     }
@@ -201,7 +201,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                                 var Ai = a.Column(i);
 
                                 temp = Complex<T>.Zero;
-                                temp = Operations<Complex<T>>.Add(temp, VectorOperations<T>.ConjugateDotProduct(k, Ai, Bj));
+                                temp = Operations<Complex<T>>.Add(temp, BlasKernels<T>.ConjugateDot(k, Ai, Bj));
                                 // A zero beta assigns the product outright, so the previous
                                 // content of C, including NaN, is never read into the result.
                                 if (object.Equals(beta, Complex<T>.Zero))
@@ -230,7 +230,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                                 // column i against B's column j, then combined with beta*C as in
                                 // the conjugated branch.
                                 temp = Complex<T>.Zero;
-                                temp = Operations<Complex<T>>.Add(temp, VectorOperations<T>.DotProduct(k, Ai, Bj));
+                                temp = Operations<Complex<T>>.Add(temp, BlasKernels<T>.Dot(k, Ai, Bj));
                                 if (object.Equals(beta, Complex<T>.Zero))
                                     Cj[i] = Operations<Complex<T>>.Multiply(alpha, temp);
                                 else
@@ -257,11 +257,11 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 
                             if (object.Equals(beta, Complex<T>.Zero))
                             {
-                                VectorOperations<Complex<T>>.Fill(m, Complex<T>.Zero, Cj);
+                                BlasKernels<Complex<T>>.Fill(m, Complex<T>.Zero, Cj);
                             }
                             else if (!object.Equals(beta, Complex<T>.One))
                             {
-                                VectorOperations<T>.Scale(m, beta, Cj);
+                                BlasKernels<T>.Scale(m, beta, Cj);
                             }
 
                             for (l = 0; l < k; l++)
@@ -273,7 +273,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                                     // conjugate of B's entry with alpha. B's row j supplies column
                                     // j of conjg(B').
                                     temp = Operations<Complex<T>>.ConjugateMultiply(Br[l], alpha);
-                                    VectorOperations<T>.AddScaled(m, Cj, temp, Al);
+                                    BlasKernels<T>.AddScaled(m, Cj, temp, Al);
                                 }
                             }
                         }
@@ -289,11 +289,11 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 
                             if (object.Equals(beta, Complex<T>.Zero))
                             {
-                                VectorOperations<Complex<T>>.Fill(m, Complex<T>.Zero, Cj);
+                                BlasKernels<Complex<T>>.Fill(m, Complex<T>.Zero, Cj);
                             }
                             else if (!object.Equals(beta, Complex<T>.One))
                             {
-                                VectorOperations<T>.Scale(m, beta, Cj);
+                                BlasKernels<T>.Scale(m, beta, Cj);
                             }
 
                             for (l = 0; l < k; l++)
@@ -302,7 +302,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                                 if (!object.Equals(Br[l], Complex<T>.Zero))
                                 {
                                     temp = Operations<Complex<T>>.Multiply(alpha, Br[l]);
-                                    VectorOperations<T>.AddScaled(m, Cj, temp, Al);
+                                    BlasKernels<T>.AddScaled(m, Cj, temp, Al);
                                 }
                             }
                         }
@@ -356,7 +356,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                                 temp = Complex<T>.Zero;
                                 // The dot product runs over k entries of A's column i and B's row
                                 // j, conjugating only A. This matches conjg(A')*B'.
-                                temp = Operations<Complex<T>>.Add(temp, VectorOperations<T>.ConjugateDotProduct(k, Ai, Br));
+                                temp = Operations<Complex<T>>.Add(temp, BlasKernels<T>.ConjugateDot(k, Ai, Br));
                                 if (object.Equals(beta, Complex<T>.Zero))
                                     Cj[i] = Operations<Complex<T>>.Multiply(alpha, temp);
                                 else
@@ -412,7 +412,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                                 temp = Complex<T>.Zero;
                                 // Neither operand is conjugated. A's column i and B's row j both
                                 // have length k here.
-                                temp = Operations<Complex<T>>.Add(temp, VectorOperations<T>.DotProduct(k, Ai, Br));
+                                temp = Operations<Complex<T>>.Add(temp, BlasKernels<T>.Dot(k, Ai, Br));
                                 if (object.Equals(beta, Complex<T>.Zero))
                                     Cj[i] = Operations<Complex<T>>.Multiply(alpha, temp);
                                 else
@@ -535,11 +535,11 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                     // held before, including NaN or infinity, does not reach the result.
                     if (object.Equals(beta, Complex<T>.Zero))
                     {
-                        VectorOperations<Complex<T>>.Fill(leny, Complex<T>.Zero, y);
+                        BlasKernels<Complex<T>>.Fill(leny, Complex<T>.Zero, y);
                     }
                     else
                     {
-                        VectorOperations<T>.Scale(leny, beta, y);
+                        BlasKernels<T>.Scale(leny, beta, y);
                     }
                 }
                 else
@@ -588,7 +588,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                         if (!object.Equals(vx[jx1], Complex<T>.Zero))
                         {
                             temp = Operations<Complex<T>>.Multiply(alpha, vx[jx1]);
-                            VectorOperations<T>.AddScaled(m, y, temp, Ajaxis);
+                            BlasKernels<T>.AddScaled(m, y, temp, Ajaxis);
                         }
                         jx1 += incx;
                     }
@@ -634,11 +634,11 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 
                         if (noconj)
                         {
-                            temp = Operations<Complex<T>>.Add(temp, VectorOperations<T>.DotProduct(m, Ajaxis, x));
+                            temp = Operations<Complex<T>>.Add(temp, BlasKernels<T>.Dot(m, Ajaxis, x));
                         }
                         else
                         {
-                            temp = Operations<Complex<T>>.Add(temp, VectorOperations<T>.ConjugateDotProduct(m, Ajaxis, x));
+                            temp = Operations<Complex<T>>.Add(temp, BlasKernels<T>.ConjugateDot(m, Ajaxis, x));
                         }
                         // Each column of A yields one entry of y. y is walked with its own stride
                         // from ky - 1 and receives alpha times the dot product added to the
@@ -757,7 +757,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                         // Per the summary, column j gains alpha*conjg(y[j]) times x, so the factor
                         // for the whole column is formed once before the inner loop.
                         temp = Operations<Complex<T>>.ConjugateMultiply(vy[ky], alpha);
-                        VectorOperations<T>.AddScaled(m, Ajaxis, temp, x);
+                        BlasKernels<T>.AddScaled(m, Ajaxis, temp, x);
                     }
                     ky += incy;
                 }
@@ -863,7 +863,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                     if (!object.Equals(vy[ky], Complex<T>.Zero))
                     {
                         temp = Operations<Complex<T>>.Multiply(alpha, vy[ky]);
-                        VectorOperations<T>.AddScaled(m, Ajaxis, temp, x);
+                        BlasKernels<T>.AddScaled(m, Ajaxis, temp, x);
                     }
                     ky += incy;
                 }

@@ -828,11 +828,11 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                 case MatrixStructure.Diagonal:
                     // The diagonal case scales the first k elements of y, rather than m as the
                     // other cases do.
-                    XN<T>.V(k, beta, y);
+                    BlasKernels<T>.Scale(k, beta, y);
                     // With a unit diagonal, alpha times the first k elements of x is added to y,
                     // and a is not read.
                     if (matrixDiagonal == MatrixDiagonal.UnitDiagonal)
-                        XN<T>.O(k, y, alpha, x);
+                        BlasKernels<T>.AddScaled(k, y, alpha, x);
                     else
                     {
                         // Each diagonal value is found by searching column i for row i. Columns
@@ -877,9 +877,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
         static void ScaleByBeta(int length, T beta, ArraySlice<T> y)
         {
             if (Operations<T>.IsZero(beta))
-                XN<T>.O(length, Operations<T>.Zero, y);
+                BlasKernels<T>.Fill(length, Operations<T>.Zero, y);
             else if (!Operations<T>.IsOne(beta))
-                XN<T>.V(length, beta, y);
+                BlasKernels<T>.Scale(length, beta, y);
         }
 
         /// <summary>

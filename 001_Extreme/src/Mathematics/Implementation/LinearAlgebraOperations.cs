@@ -1,0 +1,157 @@
+using System;
+using System.Diagnostics;
+using Extreme.Collections;
+
+namespace Extreme.Mathematics.Implementation
+{
+	/// <summary>
+	/// Contract for dense BLAS-like back-ends, with one overload set for the real element type
+	/// and one for the complex type. Norms and scale factors of complex operands are real.
+	/// </summary>
+	[DebuggerDisplay("{Name}")]
+	public abstract class LinearAlgebraOperations<TReal, TComplex> :
+		IImplementation, IParallelized
+	{
+		protected LinearAlgebraOperations()
+		{
+		}
+
+		#region Error reporting
+
+		/// <summary>
+		/// Reports that argument number info of the routine srname had an illegal value.
+		/// </summary>
+		public virtual void XERBLA(string srname, int info)
+		{
+			Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ThrowLapackError(srname.Trim(), info);
+		}
+
+		/// <summary>
+		/// Called by the routines in the place of XERBLA with the routine name and the position
+		/// of the bad argument.
+		/// </summary>
+		public virtual void OptimalWorkspaceSize(string srname, int info)
+		{
+			XERBLA(srname, info);
+		}
+
+		#endregion
+
+		#region Real operations
+
+		public abstract void MultiplyInPlace(int n, TReal alpha, ArraySlice<TReal> x);
+		public abstract void MultiplyAndAddInPlace(int n, TReal alpha, ArraySlice<TReal> x, ArraySlice<TReal> y);
+		public abstract void Swap(int n, ArraySlice<TReal> x, ArraySlice<TReal> y);
+		public abstract void Copy(int n, ArraySlice<TReal> x, ArraySlice<TReal> y);
+		public abstract TReal TwoNorm(int n, ArraySlice<TReal> x);
+		public abstract TReal OneNorm(int n, ArraySlice<TReal> x);
+		public abstract int AbsoluteMaxIndex(int n, ArraySlice<TReal> x);
+		public abstract void CreateGivensRotation(ref TReal a, ref TReal b, ref TReal c, ref TReal s);
+		public abstract void CreateModifiedGivensRotation(ref TReal d1, ref TReal d2, ref TReal x1, TReal y1, TReal[] param);
+		public abstract void ApplyModifiedGivensRotation(int n, ArraySlice<TReal> x, ArraySlice<TReal> y, TReal[] param);
+		public abstract void Rotate(int n, ArraySlice<TReal> x, ArraySlice<TReal> y, TReal c, TReal s);
+		public abstract TReal DotProduct(int n, ArraySlice<TReal> x, ArraySlice<TReal> y);
+		public abstract void MultiplyAndAddInPlace(TransposeOperation transA, int m, int n, TReal alpha, Array2D<TReal> a, ArraySlice<TReal> x, TReal beta, ArraySlice<TReal> y);
+		public abstract void TriangularMultiplyInPlace(MatrixTriangle storageTriangle, TransposeOperation transA, MatrixDiagonal diag, int n, Array2D<TReal> a, ArraySlice<TReal> x);
+		public abstract void TriangularSolveInPlace(MatrixTriangle storageTriangle, TransposeOperation transA, MatrixDiagonal diag, int n, Array2D<TReal> a, ArraySlice<TReal> x);
+		public abstract void SymmetricMultiplyAndAddInPlace(MatrixTriangle storageTriangle, int n, TReal alpha, Array2D<TReal> a, ArraySlice<TReal> x, TReal beta, ArraySlice<TReal> y);
+		public abstract void RankUpdate(int m, int n, TReal alpha, ArraySlice<TReal> x, ArraySlice<TReal> y, Array2D<TReal> a);
+		public abstract void SymmetricRankUpdate(MatrixTriangle storageTriangle, int n, TReal alpha, ArraySlice<TReal> x, Array2D<TReal> a);
+		public abstract void SymmetricRankUpdate(MatrixTriangle storageTriangle, int n, TReal alpha, ArraySlice<TReal> x, ArraySlice<TReal> y, Array2D<TReal> a);
+		public abstract void BandMultiplyAndAddInPlace(TransposeOperation transA, int m, int n, int kl, int ku, TReal alpha, Array2D<TReal> a, ArraySlice<TReal> x, TReal beta, ArraySlice<TReal> y);
+		public abstract void BandSymmetricMultiplyAndAddInPlace(MatrixTriangle storageTriangle, int n, int k, TReal alpha, Array2D<TReal> a, ArraySlice<TReal> x, TReal beta, ArraySlice<TReal> y);
+		public abstract void BandTriangularMultiplyInPlace(MatrixTriangle storageTriangle, TransposeOperation transA, MatrixDiagonal diag, int n, int k, Array2D<TReal> a, ArraySlice<TReal> x);
+		public abstract void BandTriangularSolveInPlace(MatrixTriangle storageTriangle, TransposeOperation transA, MatrixDiagonal diag, int n, int k, Array2D<TReal> a, ArraySlice<TReal> x);
+		public abstract void MultiplyAndAddInPlace(TransposeOperation transA, TransposeOperation transB, int m, int n, int k, TReal alpha, Array2D<TReal> a, Array2D<TReal> b, TReal beta, Array2D<TReal> c);
+		public abstract void SymmetricMultiplyAndAddInPlace(MatrixOperationSide side, MatrixTriangle storageTriangle, int m, int n, TReal alpha, Array2D<TReal> a, Array2D<TReal> b, TReal beta, Array2D<TReal> c);
+		public abstract void TriangularMultiplyInPlace(MatrixOperationSide side, MatrixTriangle storageTriangle, TransposeOperation transA, MatrixDiagonal diag, int m, int n, TReal alpha, Array2D<TReal> a, Array2D<TReal> b);
+		public abstract void TriangularSolveInPlace(MatrixOperationSide side, MatrixTriangle storageTriangle, TransposeOperation transA, MatrixDiagonal diag, int m, int n, TReal alpha, Array2D<TReal> a, Array2D<TReal> b);
+		public abstract void SymmetricRankUpdate(MatrixTriangle storageTriangle, TransposeOperation trans, int n, int k, TReal alpha, Array2D<TReal> a, TReal beta, Array2D<TReal> c);
+		public abstract void SymmetricRankUpdate(MatrixTriangle storageTriangle, TransposeOperation trans, int n, int k, TReal alpha, Array2D<TReal> a, Array2D<TReal> b, TReal beta, Array2D<TReal> c);
+		public abstract void Copy(MatrixTriangle storageTriangle, int m, int n, Array2D<TReal> a, Array2D<TReal> b);
+		public abstract TReal FullMatrixNorm(MatrixNorm norm, int m, int n, Array2D<TReal> a);
+		public abstract TReal TriangularMatrixNorm(MatrixNorm norm, MatrixTriangle storageTriangle, MatrixDiagonal diag, int m, int n, Array2D<TReal> a);
+		public abstract TReal SymmetricMatrixNorm(MatrixNorm norm, MatrixTriangle storageTriangle, int n, Array2D<TReal> a);
+
+		#endregion
+
+		#region Complex operations
+
+		public abstract void MultiplyInPlace(int n, TReal alpha, ArraySlice<TComplex> x);
+		public abstract void MultiplyInPlace(int n, TComplex alpha, ArraySlice<TComplex> x);
+		public abstract void MultiplyAndAddInPlace(int n, TComplex alpha, ArraySlice<TComplex> x, ArraySlice<TComplex> y);
+		public abstract void Swap(int n, ArraySlice<TComplex> x, ArraySlice<TComplex> y);
+		public abstract void Copy(int n, ArraySlice<TComplex> x, ArraySlice<TComplex> y);
+		public abstract TReal TwoNorm(int n, ArraySlice<TComplex> x);
+		public abstract TReal RealOneNorm(int n, ArraySlice<TComplex> x);
+		public abstract int AbsoluteMaxIndex(int n, ArraySlice<TComplex> x);
+		public abstract void Rotate(int n, ArraySlice<TComplex> x, ArraySlice<TComplex> y, TReal c, TReal s);
+		public abstract TComplex DotProduct(int n, ArraySlice<TComplex> x, ArraySlice<TComplex> y);
+		public abstract TComplex ConjugateDotProduct(int n, ArraySlice<TComplex> x, ArraySlice<TComplex> y);
+		public abstract void MultiplyAndAddInPlace(TransposeOperation transA, int m, int n, TComplex alpha, Array2D<TComplex> a, ArraySlice<TComplex> x, TComplex beta, ArraySlice<TComplex> y);
+		public abstract void TriangularMultiplyInPlace(MatrixTriangle storageTriangle, TransposeOperation transA, MatrixDiagonal diag, int n, Array2D<TComplex> a, ArraySlice<TComplex> x);
+		public abstract void TriangularSolveInPlace(MatrixTriangle storageTriangle, TransposeOperation transA, MatrixDiagonal diag, int n, Array2D<TComplex> a, ArraySlice<TComplex> x);
+		public abstract void RankUpdate(int m, int n, TComplex alpha, ArraySlice<TComplex> x, ArraySlice<TComplex> y, Array2D<TComplex> a);
+		public abstract void ConjugateRankUpdate(int m, int n, TComplex alpha, ArraySlice<TComplex> x, ArraySlice<TComplex> y, Array2D<TComplex> a);
+		public abstract void HermitianMultiplyAndAddInPlace(MatrixTriangle storageTriangle, int n, TComplex alpha, Array2D<TComplex> a, ArraySlice<TComplex> x, TComplex beta, ArraySlice<TComplex> y);
+		public abstract void HermitianRankUpdate(MatrixTriangle storageTriangle, int n, TReal alpha, ArraySlice<TComplex> x, Array2D<TComplex> a);
+		public abstract void HermitianRankUpdate(MatrixTriangle storageTriangle, int n, TComplex alpha, ArraySlice<TComplex> x, ArraySlice<TComplex> y, Array2D<TComplex> a);
+		public abstract void BandMultiplyAndAddInPlace(TransposeOperation transA, int m, int n, int kl, int ku, TComplex alpha, Array2D<TComplex> a, ArraySlice<TComplex> x, TComplex beta, ArraySlice<TComplex> y);
+		public abstract void BandTriangularMultiplyInPlace(MatrixTriangle storageTriangle, TransposeOperation transA, MatrixDiagonal diag, int n, int k, Array2D<TComplex> a, ArraySlice<TComplex> x);
+		public abstract void BandTriangularSolveInPlace(MatrixTriangle storageTriangle, TransposeOperation transA, MatrixDiagonal diag, int n, int k, Array2D<TComplex> a, ArraySlice<TComplex> x);
+		public abstract void MultiplyAndAddInPlace(TransposeOperation transA, TransposeOperation transB, int m, int n, int k, TComplex alpha, Array2D<TComplex> a, Array2D<TComplex> b, TComplex beta, Array2D<TComplex> c);
+		public abstract void SymmetricMultiplyAndAddInPlace(MatrixOperationSide side, MatrixTriangle storageTriangle, int m, int n, TComplex alpha, Array2D<TComplex> a, Array2D<TComplex> b, TComplex beta, Array2D<TComplex> c);
+		public abstract void HermitianMultiplyAndAddInPlace(MatrixOperationSide side, MatrixTriangle storageTriangle, int m, int n, TComplex alpha, Array2D<TComplex> a, Array2D<TComplex> b, TComplex beta, Array2D<TComplex> c);
+		public abstract void TriangularMultiplyInPlace(MatrixOperationSide side, MatrixTriangle storageTriangle, TransposeOperation transA, MatrixDiagonal diag, int m, int n, TComplex alpha, Array2D<TComplex> a, Array2D<TComplex> b);
+		public abstract void TriangularSolveInPlace(MatrixOperationSide side, MatrixTriangle storageTriangle, TransposeOperation transA, MatrixDiagonal diag, int m, int n, TComplex alpha, Array2D<TComplex> a, Array2D<TComplex> b);
+		public abstract void SymmetricRankUpdate(MatrixTriangle storageTriangle, TransposeOperation trans, int n, int k, TComplex alpha, Array2D<TComplex> a, TComplex beta, Array2D<TComplex> c);
+		public abstract void SymmetricRankUpdate(MatrixTriangle storageTriangle, TransposeOperation trans, int n, int k, TComplex alpha, Array2D<TComplex> a, Array2D<TComplex> b, TComplex beta, Array2D<TComplex> c);
+		public abstract void HermitianRankUpdate(MatrixTriangle storageTriangle, TransposeOperation trans, int n, int k, TReal alpha, Array2D<TComplex> a, TReal beta, Array2D<TComplex> c);
+		public abstract void HermitianRankUpdate(MatrixTriangle storageTriangle, TransposeOperation trans, int n, int k, TComplex alpha, Array2D<TComplex> a, Array2D<TComplex> b, TReal beta, Array2D<TComplex> c);
+		public abstract void Copy(MatrixTriangle storageTriangle, int m, int n, Array2D<TComplex> a, Array2D<TComplex> b);
+		public abstract TReal FullMatrixNorm(MatrixNorm norm, int m, int n, Array2D<TComplex> a);
+		public abstract TReal TriangularMatrixNorm(MatrixNorm norm, MatrixTriangle storageTriangle, MatrixDiagonal diag, int m, int n, Array2D<TComplex> a);
+		public abstract TReal SymmetricMatrixNorm(MatrixNorm norm, MatrixTriangle storageTriangle, int n, Array2D<TComplex> a);
+		public abstract TReal HermitianMatrixNorm(MatrixNorm norm, MatrixTriangle storageTriangle, int n, Array2D<TComplex> a);
+
+		#endregion
+
+		#region IImplementation Members
+
+		public abstract string Name
+		{
+			get;
+		}
+
+		/// <summary>
+		/// Fixed to the abstract type itself so every derived back-end registers under the same
+		/// contract.
+		/// </summary>
+		public Type ImplementedType
+		{
+			get { return typeof(LinearAlgebraOperations<TReal, TComplex>); }
+		}
+
+		public abstract System.Reflection.ProcessorArchitecture Platform
+		{
+			get;
+		}
+
+		#endregion
+
+		#region IParallelized Members
+
+		public virtual int MaxDegreeOfParallelism
+		{
+			get { return 1; }
+			set { }
+		}
+
+		public virtual bool HasSharedDegreeOfParallelism
+		{
+			get { return false; }
+		}
+
+		#endregion
+	}
+}
