@@ -739,11 +739,11 @@ namespace Extreme
 					QQ.O(m, beta, y);
 				else if (alpha == 1)
 				{
-					YQ.O(m, n, a, x, beta, y);
+					DG.MultiplyAndAddInPlace(m, n, a, x, beta, y);
 				}
 				else
 				{
-					YQ.O(m, n, alpha, a, x, beta, y);
+					DG.MultiplyAndAddInPlace(m, n, alpha, a, x, beta, y);
 				}
 			}
 			else
@@ -752,11 +752,11 @@ namespace Extreme
 					QQ.O(n, beta, y);
 				else if (alpha == 1)
 				{
-					YQ.Z(m, n, a, x, beta, y);
+					DG.TransposeMultiplyAndAddInPlace(m, n, a, x, beta, y);
 				}
 				else
 				{
-					YQ.Z(m, n, alpha, a, x, beta, y);
+					DG.TransposeMultiplyAndAddInPlace(m, n, alpha, a, x, beta, y);
 				}
 			}
 		}
@@ -1795,12 +1795,12 @@ namespace Extreme
 				if (transA == TransposeOperation.None || transA == TransposeOperation.Conjugate)
 				{
 					for (int j = 0; j < n; ++j)
-						YQ.V(m, k, alpha, a, b.Column(j), beta, c.Column(j));
+						DG.MultiplyAndAddInPlace(m, k, alpha, a, b.Column(j), beta, c.Column(j));
 				}
 				else
 				{
 					for (int j = 0; j < n; ++j)
-						YQ.AB(k, m, alpha, a, b.Column(j), beta, c.Column(j));
+						DG.TransposeMultiplyAndAddInPlace(k, m, alpha, a, b.Column(j), beta, c.Column(j));
 				}
 			}
 			else
@@ -1808,12 +1808,12 @@ namespace Extreme
 				if (transA == TransposeOperation.None || transA == TransposeOperation.Conjugate)
 				{
 					for (int j = 0; j < n; ++j)
-						YQ.V(m, k, alpha, a, b.Row(j), beta, c.Column(j));
+						DG.MultiplyAndAddInPlace(m, k, alpha, a, b.Row(j), beta, c.Column(j));
 				}
 				else
 				{
 					for (int j = 0; j < n; ++j)
-						YQ.AB(k, m, alpha, a, b.Row(j), beta, c.Column(j));
+						DG.TransposeMultiplyAndAddInPlace(k, m, alpha, a, b.Row(j), beta, c.Column(j));
 				}
 			}
 		}

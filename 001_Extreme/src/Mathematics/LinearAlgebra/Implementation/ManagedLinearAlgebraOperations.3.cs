@@ -848,12 +848,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
 
             else if (transA == TransposeOperation.ConjugateTranspose)
             {
-                NC(storageTriangle, diag, n, a, x);
+                TriangularMultiplyInPlaceNC(storageTriangle, diag, n, a, x);
             }
 
             else if (transA == TransposeOperation.Transpose)
             {
-                MC(storageTriangle, diag, n, a, x);
+                TriangularMultiplyInPlaceNN(storageTriangle, diag, n, a, x);
             }
 
             else
