@@ -298,7 +298,7 @@ namespace Extreme
             double tau = 0;
             double temp = 0;
             double z = 0;
-            eps = (O('P'));
+            eps = (DLAMCH('P'));
             // When c is already 0 the matrix is upper triangular, so the identity rotation is
             // used.
             if (!(c == 0))

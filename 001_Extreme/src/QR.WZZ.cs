@@ -90,7 +90,7 @@ namespace Extreme
 				return;
 			}
 
-			smlnum = O('S');
+			smlnum = DLAMCH('S');
 
 			// Estimate the 1-norm of inv(A).
 			kase = 0;
@@ -491,9 +491,9 @@ namespace Extreme
 			}
 
 			// Determine the unit roundoff and over/underflow thresholds.
-			eps = O('E');
+			eps = DLAMCH('E');
 			eps2 = Elementary.Pow(eps, 2);
-			safmin = O('S');
+			safmin = DLAMCH('S');
 			safmax = 1d / safmin;
 			ssfmax = Math.Sqrt(safmax) / 3d;
 			ssfmin = Math.Sqrt(safmin) / eps2;

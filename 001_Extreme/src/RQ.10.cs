@@ -7,10 +7,10 @@ namespace Extreme
 	using Extreme.Collections;
 	using Extreme.Mathematics;
 
-	using CoreLinearAlgebra = Extreme.Mathematics.CoreImplementations.LinearAlgebra;
-
 	internal partial class RQ
 	{
+		private static Extreme.Mathematics.Implementation.LinearAlgebraOperations<double, DoubleComplex> CoreLinearAlgebra => CoreImplementations.LinearAlgebra;
+
 		public static void O(MatrixNorm norm, MatrixTriangle triangle, MatrixDiagonal diagonal, int size, Array2D<DoubleComplex> matrix, out double reciprocalCondition, Array1D<DoubleComplex> work, Array1D<double> realWork, out int info)
 		{
 			reciprocalCondition = 0.0;
@@ -50,7 +50,7 @@ namespace Extreme
 			}
 			// The safe minimum is scaled by the order and used as the threshold below which
 			// rescaling would overflow.
-			var smallNumber = O('S')*Math.Max(1, size);
+			var smallNumber = DLAMCH('S')*Math.Max(1, size);
 			var matrixNorm = O(norm, triangle, diagonal, size, size, matrix, realWork);
 			// A zero norm, or a NaN one, leaves reciprocalCondition at 0, which marks the matrix
 			// as singular.
@@ -172,7 +172,7 @@ namespace Extreme
 				reciprocalCondition = 1.0;
 				return;
 			}
-			var smallNumber = O('S')*Math.Max(size, 1);
+			var smallNumber = DLAMCH('S')*Math.Max(size, 1);
 			var matrixNorm = V(norm, triangle, diagonal, size, bandwidth, matrix, realWork);
 			if (!(matrixNorm > 0.0))
 				return;

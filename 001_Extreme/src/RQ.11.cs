@@ -4,6 +4,7 @@ using Extreme.Mathematics;
 using static Extreme.Mathematics.CoreImplementations;
 using Extreme.Mathematics.Generic;
 using Extreme.Mathematics.LinearAlgebra.Implementation;
+using static Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack;
 
 namespace Extreme
 {
@@ -389,7 +390,7 @@ namespace Extreme
                 {
                     // The row holds the reflector vector, which is conjugated in place because the
                     // LQ reflector is applied as H(i)'; it is conjugated back afterwards.
-                    dpd(n - i - 1, a.RowFrom(i, i + 1));
+                    ZLACGV(n - i - 1, a.RowFrom(i, i + 1));
                     if (i + 1 < m)
                     {
                         // The implicit unit leading element of the vector is stored before the
@@ -401,7 +402,7 @@ namespace Extreme
                     // Scaling by -tau turns the stored vector into the trailing part of row i of
                     // Q.
                     LinearAlgebra.MultiplyInPlace(n - i - 1, -tau[i], a.RowFrom(i, i + 1));
-                    dpd(n - i - 1, a.RowFrom(i, i + 1));
+                    ZLACGV(n - i - 1, a.RowFrom(i, i + 1));
                 }
 
                 // The diagonal of row i of H(i)' is 1 - conj(tau).
@@ -931,7 +932,7 @@ namespace Extreme
                 {
                     // The row-wise reflector vector is conjugated in place for the update and
                     // restored afterwards, so a is unchanged on return.
-                    dpd(nq - i - 1, a.RowFrom(i, i + 1));
+                    ZLACGV(nq - i - 1, a.RowFrom(i, i + 1));
                 }
 
                 // The diagonal entry is saved and restored because the reflector's implicit
@@ -943,7 +944,7 @@ namespace Extreme
 
                 if (i + 1 < nq)
                 {
-                    dpd(nq - i - 1, a.RowFrom(i, i + 1));
+                    ZLACGV(nq - i - 1, a.RowFrom(i, i + 1));
                 }
             }
             return;

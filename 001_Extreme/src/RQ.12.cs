@@ -134,7 +134,7 @@ namespace Extreme
 
             /* Determine machine dependent parameters to control overflow. */
 
-            smlnum = O('S') / O('P');
+            smlnum = DLAMCH('S') / DLAMCH('P');
             bignum = 1 / smlnum;
             scale = 1;
 
@@ -903,7 +903,7 @@ namespace Extreme
                     /* General case */
 
                     beta = -ManagedLapack.CopySign(V(alpha, xnorm), alpha);
-                    safmin = O('S') / O('E');
+                    safmin = DLAMCH('S') / DLAMCH('E');
                     knt = 0;
                     cond = !(Math.Abs(beta) < safmin);
                     if (!cond)

@@ -208,7 +208,7 @@ namespace Extreme
             }
 
             // Compute the scaling bounds.
-            sfmin1 = O('S') / O('P');
+            sfmin1 = DLAMCH('S') / DLAMCH('P');
             // sfmin1 is the safe minimum divided by the precision, and its reciprocal is sfmax1.
             // The doubled pair sfmin2 and sfmax2 is used as the stop limit inside the power-of-two
             // loops below, so f, c and r stay clear of overflow and underflow.
@@ -691,8 +691,8 @@ namespace Extreme
                 return;
 
             // Get machine constants.
-            eps = O('P');
-            smlnum = O('S');
+            eps = DLAMCH('P');
+            smlnum = DLAMCH('S');
             bignum = 1 / smlnum;
             O(ref smlnum, ref bignum);
 

@@ -57,7 +57,7 @@ namespace Extreme
 
 			// Compute factorization.
 			mn = Math.Min(m, n);
-			tol3z = Math.Sqrt(O('E'));
+			tol3z = Math.Sqrt(DLAMCH('E'));
 
 			// Move initial columns up front.
 			nextColumn = 0;
@@ -355,7 +355,7 @@ namespace Extreme
 
 			// smlnum is the safe minimum. It is used below to detect when rescaling the iterate by
 			// 1/scale would overflow.
-			smlnum = O('S');
+			smlnum = DLAMCH('S');
 
 			// Estimate the norm of inv(A).
 			ainvnm = 0.0;

@@ -651,8 +651,8 @@ namespace Extreme
 			}
 
 			/* Get machine constants. */
-			safmin = O('S');
-			eps = O('P');
+			safmin = DLAMCH('S');
+			eps = DLAMCH('P');
 			smlnum = safmin / eps;
 			bignum = 1 / smlnum;
 			rmin = Math.Sqrt(smlnum);

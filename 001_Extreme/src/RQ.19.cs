@@ -123,10 +123,10 @@ namespace Extreme
 		}
 		// An empty matrix needs no work once the arguments have passed the checks.
 		if (n == 0) return;
-		unfl = O('S');
+		unfl = DLAMCH('S');
 		ovfl = 1d / unfl;
 		O(ref unfl, ref ovfl);
-		ulp = O('P');
+		ulp = DLAMCH('P');
 		// smlnum is the smallest magnitude treated as nonzero in the solves, and bignum its
 		// reciprocal bound; for example, with n = 100 the threshold is unfl * 100 / ulp.
 		smlnum = unfl * (n / ulp);

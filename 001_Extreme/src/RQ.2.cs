@@ -1,5 +1,6 @@
 using System;
 using System.Linq;
+using static Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack;
 
 namespace Extreme
 {
@@ -61,9 +62,9 @@ namespace Extreme
       lastNormUpdate = -1;
       k = -1;
       // Downdating a norm loses relative accuracy once the remaining norm falls to about the
-      // square root of the value returned by O('E'). Past that point the norm is recomputed rather
+      // square root of the value returned by DLAMCH('E'). Past that point the norm is recomputed rather
       // than scaled.
-      tolerance = System.Math.Sqrt(O('E'));
+      tolerance = System.Math.Sqrt(DLAMCH('E'));
 
       // Factor the columns one at a time.
       while (k + 1 < blockSize && (lastNormUpdate + 1 == 0))
@@ -300,9 +301,9 @@ namespace Extreme
         for (i = 0; i < blockSize; i++)
         {
           // Update A(i:m, i)
-          dpd(i, y.Row(i));
+          ZLACGV(i, y.Row(i));
           linearAlgebra.MultiplyAndAddInPlace(TransposeOperation.None, rows - i, i, -DoubleComplex.One, a.From(i, 0), y.Row(i), DoubleComplex.One, a.ColumnFrom(i, i));
-          dpd(i, y.Row(i));
+          ZLACGV(i, y.Row(i));
           linearAlgebra.MultiplyAndAddInPlace(TransposeOperation.None, rows - i, i, -DoubleComplex.One, x.From(i, 0), a.Column(i), DoubleComplex.One, a.ColumnFrom(i, i));
 
           // Generate the reflector Q(i)
@@ -327,13 +328,13 @@ namespace Extreme
             linearAlgebra.MultiplyInPlace(columns - i - 1, tauQ[i], y.ColumnFrom(i + 1, i));
 
             // Update A(i, i+1:n)
-            dpd(columns - i - 1, a.RowFrom(i, i + 1));
-            dpd(i + 1, a.Row(i));
+            ZLACGV(columns - i - 1, a.RowFrom(i, i + 1));
+            ZLACGV(i + 1, a.Row(i));
             linearAlgebra.MultiplyAndAddInPlace(TransposeOperation.None, columns - i - 1, i + 1, -DoubleComplex.One, y.From(i + 1, 0), a.Row(i), DoubleComplex.One, a.RowFrom(i, i + 1));
-            dpd(i + 1, a.Row(i));
-            dpd(i, x.Row(i));
+            ZLACGV(i + 1, a.Row(i));
+            ZLACGV(i, x.Row(i));
             linearAlgebra.MultiplyAndAddInPlace(TransposeOperation.ConjugateTranspose, i, columns - i - 1, -DoubleComplex.One, a.From(0, i + 1), x.Row(i), DoubleComplex.One, a.RowFrom(i, i + 1));
-            dpd(i, x.Row(i));
+            ZLACGV(i, x.Row(i));
 
             // Generate the reflector P(i)
             alpha = a[i, i + 1];
@@ -355,7 +356,7 @@ namespace Extreme
             linearAlgebra.MultiplyInPlace(rows - i - 1, tauP[i], x.ColumnFrom(i + 1, i));
             // This matches the dpd call that opened the A(i, i+1:n) update, so the stored row
             // returns to its convention.
-            dpd(columns - i - 1, a.RowFrom(i, i + 1));
+            ZLACGV(columns - i - 1, a.RowFrom(i, i + 1));
           }
         }
       }
@@ -365,13 +366,13 @@ namespace Extreme
         for (i = 0; i < blockSize; i++)
         {
           // Update A(i, i:n)
-          dpd(columns - i, a.RowFrom(i, i));
-          dpd(i, a.Row(i));
+          ZLACGV(columns - i, a.RowFrom(i, i));
+          ZLACGV(i, a.Row(i));
           linearAlgebra.MultiplyAndAddInPlace(TransposeOperation.None, columns - i, i, -DoubleComplex.One, y.From(i, 0), a.Row(i), DoubleComplex.One, a.RowFrom(i, i));
-          dpd(i, a.Row(i));
-          dpd(i, x.Row(i));
+          ZLACGV(i, a.Row(i));
+          ZLACGV(i, x.Row(i));
           linearAlgebra.MultiplyAndAddInPlace(TransposeOperation.ConjugateTranspose, i, columns - i, -DoubleComplex.One, a.From(0, i), x.Row(i), DoubleComplex.One, a.RowFrom(i, i));
-          dpd(i, x.Row(i));
+          ZLACGV(i, x.Row(i));
 
           // Generate the reflector P(i)
           alpha = a[i, i];
@@ -388,12 +389,12 @@ namespace Extreme
             linearAlgebra.MultiplyAndAddInPlace(TransposeOperation.None, i, columns - i, DoubleComplex.One, a.From(0, i), a.RowFrom(i, i), DoubleComplex.Zero, x.Column(i));
             linearAlgebra.MultiplyAndAddInPlace(TransposeOperation.None, rows - i - 1, i, -DoubleComplex.One, x.From(i + 1, 0), x.Column(i), DoubleComplex.One, x.ColumnFrom(i + 1, i));
             linearAlgebra.MultiplyInPlace(rows - i - 1, tauP[i], x.ColumnFrom(i + 1, i));
-            dpd(columns - i, a.RowFrom(i, i));
+            ZLACGV(columns - i, a.RowFrom(i, i));
 
             // Update A(i+1:m, i)
-            dpd(i, y.Row(i));
+            ZLACGV(i, y.Row(i));
             linearAlgebra.MultiplyAndAddInPlace(TransposeOperation.None, rows - i - 1, i, -DoubleComplex.One, a.From(i + 1, 0), y.Row(i), DoubleComplex.One, a.ColumnFrom(i + 1, i));
-            dpd(i, y.Row(i));
+            ZLACGV(i, y.Row(i));
             linearAlgebra.MultiplyAndAddInPlace(TransposeOperation.None, rows - i - 1, i + 1, -DoubleComplex.One, x.From(i + 1, 0), a.Column(i), DoubleComplex.One, a.ColumnFrom(i + 1, i));
 
             // Generate the reflector Q(i)
@@ -411,7 +412,7 @@ namespace Extreme
             linearAlgebra.MultiplyInPlace(columns - i - 1, tauQ[i], y.ColumnFrom(i + 1, i));
           }
           else
-            dpd(columns - i, a.RowFrom(i, i));
+            ZLACGV(columns - i, a.RowFrom(i, i));
         }
       }
     }

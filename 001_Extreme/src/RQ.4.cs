@@ -3,6 +3,7 @@ using Extreme.Collections;
 using Extreme.Mathematics;
 using Extreme.Mathematics.LinearAlgebra;
 using Extreme.Mathematics.LinearAlgebra.Implementation;
+using static Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack;
 
 namespace Extreme
 {
@@ -105,13 +106,13 @@ namespace Extreme
                             // Row i is conjugated in place so that the matrix-vector product below
                             // multiplies by U' rather than by the transpose. The second call
                             // restores it, so the two calls must stay paired around the product.
-                            dpd(n - i - 1, a.RowFrom(i, i + 1));
+                            ZLACGV(n - i - 1, a.RowFrom(i, i + 1));
                             // Column i above the diagonal becomes aii times itself plus the
                             // strictly upper rows 0..i-1 applied to the conjugated tail of row i.
                             // Rows below i are not read yet, so their old values are still the
                             // factor U.
                             s.MultiplyAndAddInPlace(TransposeOperation.None, i, n - i - 1, DoubleComplex.One, a.From(0, (i + 1)), a.RowFrom(i, i + 1), new DoubleComplex(aii), a.Column(i));
-                            dpd(n - i - 1, a.RowFrom(i, i + 1));
+                            ZLACGV(n - i - 1, a.RowFrom(i, i + 1));
                         }
                         else
                         {
@@ -140,12 +141,12 @@ namespace Extreme
                             // Row i left of the diagonal is conjugated before the
                             // conjugate-transpose product and conjugated back after it, so it ends
                             // with its proper value and the correct conjugation.
-                            dpd(i, a.Row(i));
+                            ZLACGV(i, a.Row(i));
                             // Row i to the left of the diagonal becomes aii times itself plus
                             // L(i+1:n,0:i)' applied to column i below the diagonal. Later rows are
                             // still the factor, because they are updated only on later passes.
                             s.MultiplyAndAddInPlace(TransposeOperation.ConjugateTranspose, n - i - 1, i, DoubleComplex.One, a.From(i + 1, 0), a.ColumnFrom(i + 1, i), new DoubleComplex(aii), a.Row(i));
-                            dpd(i, a.Row(i));
+                            ZLACGV(i, a.Row(i));
                         }
                         else
                         {
@@ -497,7 +498,7 @@ namespace Extreme
                             // triangle and then conjugated. This rebuilds the rest of column imax
                             // of the Hermitian matrix.
                             s.Copy(k - imax, a.RowFrom(imax, (imax + 1)), w.ColumnFrom((imax + 1), kw - 1));
-                            dpd(k - imax, w.ColumnFrom((imax + 1), kw - 1));
+                            ZLACGV(k - imax, w.ColumnFrom((imax + 1), kw - 1));
 
                             if ((k + 1 < n))
                             {
@@ -554,7 +555,7 @@ namespace Extreme
                             // conjugated.
                             a[kp, kp] = new DoubleComplex(a[kk, kk].Re);
                             s.Copy(kk - kp - 1, a.ColumnFrom((kp + 1), kk), a.RowFrom(kp, (kp + 1)));
-                            dpd(kk - kp - 1, a.RowFrom(kp, (kp + 1)));
+                            ZLACGV(kk - kp - 1, a.RowFrom(kp, (kp + 1)));
                             s.Copy(kp, a.Column(kk), a.Column(kp));
 
                             // Interchange rows KK and KP in last N-KK+1 columns of A
@@ -576,7 +577,7 @@ namespace Extreme
                             // W must keep U12*D with the conjugated entries that the trailing
                             // update expects. Conjugating here gives the same result as the row
                             // access used later.
-                            dpd(k, w.Column(kw));
+                            ZLACGV(k, w.Column(kw));
                         }
                         else
                         {
@@ -608,8 +609,8 @@ namespace Extreme
                             a[k - 1, k - 1] = w[k - 1, kw - 1];
                             a[k - 1, k] = w[k - 1, kw];
                             a[k, k] = w[k, kw];
-                            dpd(k, w.Column(kw));
-                            dpd(k - 1, w.Column(kw - 1));
+                            ZLACGV(k, w.Column(kw));
+                            ZLACGV(k - 1, w.Column(kw - 1));
                         }
                     }
 
@@ -750,7 +751,7 @@ namespace Extreme
                         {
                             // Copy column IMAX to column K+1 of W and update it
                             s.Copy(imax - k, a.RowFrom(imax, k), w.ColumnFrom(k, (k + 1)));
-                            dpd(imax - k, w.ColumnFrom(k, (k + 1)));
+                            ZLACGV(imax - k, w.ColumnFrom(k, (k + 1)));
                             w[imax, k + 1] = new DoubleComplex(a[imax, imax].Re);
 
                             if ((imax + 1 < n))
@@ -801,7 +802,7 @@ namespace Extreme
                             // crossing segment moves from a column to a row and is conjugated.
                             a[kp, kp] = new DoubleComplex(a[kk, kk].Re);
                             s.Copy(kp - kk - 1, a.ColumnFrom((kk + 1), kk), a.RowFrom(kp, (kk + 1)));
-                            dpd(kp - kk - 1, a.RowFrom(kp, (kk + 1)));
+                            ZLACGV(kp - kk - 1, a.RowFrom(kp, (kk + 1)));
                             if ((kp + 1 < n))
                                 s.Copy(n - kp - 1, a.ColumnFrom((kp + 1), kk), a.ColumnFrom((kp + 1), kp));
 
@@ -822,7 +823,7 @@ namespace Extreme
                                 s.MultiplyInPlace(n - k - 1, r1, a.ColumnFrom((k + 1), k));
                                 // The conjugate is stored in W, as in the upper branch, to match
                                 // how W is consumed in the A22 update.
-                                dpd(n - k - 1, w.ColumnFrom((k + 1), k));
+                                ZLACGV(n - k - 1, w.ColumnFrom((k + 1), k));
                             }
                         }
                         else
@@ -852,8 +853,8 @@ namespace Extreme
                             a[k, k] = w[k, k];
                             a[k + 1, k] = w[k + 1, k];
                             a[k + 1, k + 1] = w[k + 1, k + 1];
-                            dpd(n - k - 1, w.ColumnFrom((k + 1), k));
-                            dpd(n - k - 2, w.ColumnFrom((k + 2), (k + 1)));
+                            ZLACGV(n - k - 1, w.ColumnFrom((k + 1), k));
+                            ZLACGV(n - k - 2, w.ColumnFrom((k + 2), (k + 1)));
                         }
                     }
 

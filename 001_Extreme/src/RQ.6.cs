@@ -2,6 +2,7 @@ using System;
 using Extreme.Collections;
 using Extreme.Mathematics;
 using Extreme.Mathematics.Implementation;
+using static Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack;
 namespace Extreme
 {
     partial class RQ

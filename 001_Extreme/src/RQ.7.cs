@@ -3,6 +3,7 @@ using Extreme.Mathematics.Implementation;
 using Extreme.Mathematics;
 using Extreme.Collections;
 using Extreme.Mathematics.LinearAlgebra.Implementation;
+using static Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack;
 namespace Extreme
 {
 	internal partial class RQ
@@ -543,9 +544,9 @@ namespace Extreme
 								// The row is passed to dpd before and after the
 								// conjugate-transpose product. Both calls are needed to keep the
 								// row in the form the product expects.
-								dpd(nrhs, b.Row(k));
+								ZLACGV(nrhs, b.Row(k));
 								linearAlgebra.MultiplyAndAddInPlace(Extreme.Mathematics.TransposeOperation.ConjugateTranspose, k, nrhs, -DoubleComplex.One, b, a.Column(k), DoubleComplex.One, b.Row(k));
-								dpd(nrhs, b.Row(k));
+								ZLACGV(nrhs, b.Row(k));
 							}
 							kp = ipiv[k] - 1;
 							if(kp != k)
@@ -556,12 +557,12 @@ namespace Extreme
 						{
 							if(k + 1 > 1)
 							{
-								dpd(nrhs, b.Row(k));
+								ZLACGV(nrhs, b.Row(k));
 								linearAlgebra.MultiplyAndAddInPlace(Extreme.Mathematics.TransposeOperation.ConjugateTranspose, k, nrhs, -DoubleComplex.One, b, a.Column(k), DoubleComplex.One, b.Row(k));
-								dpd(nrhs, b.Row(k));
-								dpd(nrhs, b.Row(k + 1));
+								ZLACGV(nrhs, b.Row(k));
+								ZLACGV(nrhs, b.Row(k + 1));
 								linearAlgebra.MultiplyAndAddInPlace(Extreme.Mathematics.TransposeOperation.ConjugateTranspose, k, nrhs, -DoubleComplex.One, b, a.Column(k + 1), DoubleComplex.One, b.Row(k + 1));
-								dpd(nrhs, b.Row(k + 1));
+								ZLACGV(nrhs, b.Row(k + 1));
 							}
 							kp = -ipiv[k] - 1;
 							if(kp != k)
@@ -621,9 +622,9 @@ namespace Extreme
 						{
 							if(k + 1 < n)
 							{
-								dpd(nrhs, b.Row(k));
+								ZLACGV(nrhs, b.Row(k));
 								linearAlgebra.MultiplyAndAddInPlace(Extreme.Mathematics.TransposeOperation.ConjugateTranspose, n - k - 1, nrhs, -DoubleComplex.One, b.From(k + 1, 0), a.ColumnFrom(k + 1, k), DoubleComplex.One, b.Row(k));
-								dpd(nrhs, b.Row(k));
+								ZLACGV(nrhs, b.Row(k));
 							}
 							kp = ipiv[k] - 1;
 							if(kp != k)
@@ -634,12 +635,12 @@ namespace Extreme
 						{
 							if(k + 1 < n)
 							{
-								dpd(nrhs, b.Row(k));
+								ZLACGV(nrhs, b.Row(k));
 								linearAlgebra.MultiplyAndAddInPlace(Extreme.Mathematics.TransposeOperation.ConjugateTranspose, n - k - 1, nrhs, -DoubleComplex.One, b.From(k + 1, 0), a.ColumnFrom(k + 1, k), DoubleComplex.One, b.Row(k));
-								dpd(nrhs, b.Row(k));
-								dpd(nrhs, b.Row(k - 1));
+								ZLACGV(nrhs, b.Row(k));
+								ZLACGV(nrhs, b.Row(k - 1));
 								linearAlgebra.MultiplyAndAddInPlace(Extreme.Mathematics.TransposeOperation.ConjugateTranspose, n - k - 1, nrhs, -DoubleComplex.One, b.From(k + 1, 0), a.ColumnFrom(k + 1, k - 1), DoubleComplex.One, b.Row(k - 1));
-								dpd(nrhs, b.Row(k - 1));
+								ZLACGV(nrhs, b.Row(k - 1));
 							}
 							kp = -ipiv[k] - 1;
 							if(kp != k)

@@ -5,6 +5,7 @@ using Extreme.Mathematics.LinearAlgebra.Implementation;
 using Extreme.Mathematics.Generic;
 
 using Extreme.Collections;
+using static Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack;
 
 namespace Extreme
 {
@@ -441,12 +442,12 @@ namespace Extreme
                         // The row is conjugated around the rank-one update so that the update uses
                         // the conjugate-transpose row. It is then conjugated back to restore the
                         // stored values.
-                        dpd(count, matrix.VectorFrom(bandwidth - 1, column + 1, stride));
+                        ZLACGV(count, matrix.VectorFrom(bandwidth - 1, column + 1, stride));
                         operations.HermitianRankUpdate(MatrixTriangle.Upper,
                             count, -1,
                             matrix.VectorFrom(bandwidth - 1, column + 1, stride),
                             matrix.From(bandwidth, column + 1, stride));
-                        dpd(count, matrix.VectorFrom(bandwidth - 1, column + 1, stride));
+                        ZLACGV(count, matrix.VectorFrom(bandwidth - 1, column + 1, stride));
                     }
                 }
             }
@@ -942,12 +943,12 @@ namespace Extreme
                     {
                         // Conjugation before the product and undoing it afterwards gives the
                         // conjugated column needed for the row update without a separate copy.
-                        dpd(column, matrix.Column(column));
+                        ZLACGV(column, matrix.Column(column));
                         operations.MultiplyAndAddInPlace(TransposeOperation.Transpose,
                            column, order - column - 1, -DoubleComplex.One,
                            matrix.From(0, column + 1), matrix.Column(column), DoubleComplex.One,
                            matrix.RowFrom(column, column + 1));
-                        dpd(column, matrix.Column(column));
+                        ZLACGV(column, matrix.Column(column));
                         // Divide the updated row by the new diagonal to finish row k of U.
                         operations.MultiplyInPlace(order - column - 1,
                             1 / diagonal, matrix.RowFrom(column, column + 1));
@@ -976,12 +977,12 @@ namespace Extreme
                     //
                     if (column + 1 < order)
                     {
-                        dpd(column, matrix.Row(column));
+                        ZLACGV(column, matrix.Row(column));
                         operations.MultiplyAndAddInPlace(TransposeOperation.None,
                            order - column - 1, column, -DoubleComplex.One,
                            matrix.From(column + 1, 0), matrix.Row(column), DoubleComplex.One,
                            matrix.ColumnFrom(column + 1, column));
-                        dpd(column, matrix.Row(column));
+                        ZLACGV(column, matrix.Row(column));
                         // Divide the updated column by the new diagonal to finish column k of L.
                         operations.MultiplyInPlace(order - column - 1,
                             1 / diagonal, matrix.ColumnFrom(column + 1, column));

@@ -8,7 +8,7 @@ using Extreme.Mathematics.LinearAlgebra.Implementation;
 
 namespace Extreme
 {
-    internal partial class RQ
+    internal partial class RQ : BO<double>
     {
 
         /// <summary>
@@ -554,10 +554,10 @@ namespace Extreme
             }
 
             // ==== Machine constants for deflation ====
-            safmin = O('S');
+            safmin = DLAMCH('S');
             safmax = 1 / safmin;
             O(ref safmin, ref safmax);
-            ulp = O('P');
+            ulp = DLAMCH('P');
             // The absolute deflation threshold scales with N. It keeps tiny entries from being
             // judged relative to a zero diagonal.
             smlnum = safmin * (n / ulp);

@@ -303,7 +303,7 @@ namespace Extreme
                                                             // eps is just under the machine epsilon. Entries
                                                             // below it are treated as negligible, both for
                                                             // splitting and for lifting tiny diagonal entries.
-                                                            eps = 0.9 * O('E');
+                                                            eps = 0.9 * DLAMCH('E');
                                                             // levelCount is the number of halvings needed to
                                                             // reach subproblems of at most smallSize+1. For
                                                             // example c = 100 and smallSize = 25 gives
@@ -595,7 +595,7 @@ namespace Extreme
                                     // A zero matrix norm leaves the reciprocal condition at 0,
                                     // which means singular.
                                     if (e == 0) return;
-                                    safeMinimum = O('S');
+                                    safeMinimum = DLAMCH('S');
                                     estimate = 0;
                                     normType = MatrixNorm.OneNorm;
                                     // kase1 is the kase value on which the estimator asks for
@@ -750,7 +750,7 @@ namespace Extreme
             {
                 // An empty dimension needs no work, and e is not touched.
                 if ((a == 0) || (b == 0)) return;
-                safeMinimum = O('S');
+                safeMinimum = DLAMCH('S');
                 for (column = 0; column < System.Math.Min(a, b); column++)
                 {
                     columnVector = c.Column(column);

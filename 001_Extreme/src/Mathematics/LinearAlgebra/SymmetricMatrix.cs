@@ -9,7 +9,6 @@ using System.Security;
 using Extreme.Collections;
 using Extreme.Mathematics.LinearAlgebra.CoreImplementations;
 
-using CoreLinearAlgebra = Extreme.Mathematics.LinearAlgebra.CoreImplementations.LinearAlgebra;
 
 using System.Runtime.Serialization;
 using System.Security.Permissions;
@@ -26,6 +25,8 @@ namespace Extreme.Mathematics.LinearAlgebra
   [DebuggerTypeProxy(typeof(DebuggerProxy))]
   public sealed class SymmetricMatrix : Matrix, IDoubleStorage, IPermutable, ISerializable
   {
+    private static Extreme.Mathematics.Implementation.LinearAlgebraOperations<double, DoubleComplex> CoreLinearAlgebra => Extreme.Mathematics.CoreImplementations.LinearAlgebra;
+
     #region Private fields
 
     /// <summary>

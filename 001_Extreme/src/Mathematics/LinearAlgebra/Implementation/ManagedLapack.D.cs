@@ -19,7 +19,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             if (!(coreOperations == null || m * n <= threshold.Limit))
                 coreOperations.LUDecompose(m, n, a, ipiv, out info);
             else
-                LapackRoutines.Dgetrf(m, n, a, ipiv, out info);
+                RQ.V(m, n, a, ipiv, out info);
         }
 
         public override void LUSolve(
@@ -29,7 +29,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             if (!(coreOperations == null || n * n <= threshold.Limit))
                 coreOperations.LUSolve(trans, n, nrhs, a, ipiv, b, out info);
             else
-                LapackRoutines.Dgetrs(trans, n, nrhs, a, ipiv, b, out info);
+                RQ.Z(trans, n, nrhs, a, ipiv, b, out info);
         }
 
         public override void LUInvert(int n, RealMatrix a, IntVector ipiv, out int info)
@@ -40,11 +40,11 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 coreOperations.LUInvert(n, a, ipiv, out info);
             else
             {
-                int nb = LapackRoutines.Ilaenv(1, "DGETRI", " ", n, -1, -1, -1);
+                int nb = RQ.Z(1, "DGETRI", " ", n, -1, -1, -1);
                 int lwork = n * nb;
                 RealVector work = new RealVector(lwork);
 
-                LapackRoutines.Dgetri(n, a, ipiv, work, lwork, out info);
+                RQ.O(n, a, ipiv, work, lwork, out info);
             }
         }
 
@@ -58,7 +58,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             RealVector work = new RealVector(4 * n);
             IntVector iwork = new IntVector(n);
 
-            LapackRoutines.Dgecon(norm, n, a, anorm, out rcond, work, iwork, out info);
+            RQ.O(norm, n, a, anorm, out rcond, work, iwork, out info);
         }
         #endregion
 
@@ -70,12 +70,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 coreOperations.QRDecompose(m, n, a, tau, out info);
             else
             {
-                int nb = LapackRoutines.Ilaenv(1,
+                int nb = RQ.Z(1,
                     "DGEQRF", " ", m, n, -1, -1);
                 int lwork = n * nb;
                 RealVector work = new RealVector(lwork);
 
-                LapackRoutines.Dgeqrf(m, n, a, tau, work, lwork, out info);
+                RQ.V(m, n, a, tau, work, lwork, out info);
             }
         }
 
@@ -96,7 +96,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 lwork = 1;
             else
             {
-                int nb = LapackRoutines.Ilaenv(1,
+                int nb = RQ.Z(1,
                     "DGEQRF", " ", m, n, -1, -1);
 
                 // The pivoted QR workspace is 2n plus (n + 1) blocks; for example, n = 10 and nb =
@@ -105,7 +105,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             }
             RealVector work = new RealVector(lwork);
 
-            LapackRoutines.Dgeqp3(m, n, a, jpvt, tau, work, lwork, out info);
+            RQ.O(m, n, a, jpvt, tau, work, lwork, out info);
         }
 
         public override void QROrthogonalMultiply(MatrixOperationSide side,
@@ -115,7 +115,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             // delegation.
             Boolean left = side == MatrixOperationSide.Left;
 
-            int nb = Math.Min(64, LapackRoutines.Ilaenv(1, "DORMQR",
+            int nb = Math.Min(64, RQ.Z(1, "DORMQR",
                 ToLapackChar(side).ToString() + ToLapackChar(trans).ToString(), m, n, k, -1));
             int nw = left ? n : m;
             nw = Math.Max(1, nw);
@@ -124,7 +124,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             RealVector work = new RealVector(lwork);
 
 
-            LapackRoutines.Dormqr(side, trans, m, n, k, a, tau, c, work, lwork, out info);
+            RQ.DORMQR(side, trans, m, n, k, a, tau, c, work, lwork, out info);
         }
         #endregion
 
@@ -278,7 +278,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 coreOperations.BandLUDecompose(m, n, kl, ku, ab, ipiv, out info);
             }
             else
-            LapackRoutines.Dgbtrf(m, n, kl, ku, ab, ipiv, out info);
+            RQ.BB(m, n, kl, ku, ab, ipiv, out info);
         }
 
         public override void BandLUSolve(TransposeOperation trans, int n, int kl, int ku,
@@ -289,7 +289,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 coreOperations.BandLUSolve(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
             }
             else
-                LapackRoutines.Dgbtrs(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
+                RQ.AB(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
         }
 
         public override void BandLUEstimateCondition(MatrixNorm norm, int n, int kl, int ku,
@@ -305,7 +305,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 RealVector work = new RealVector(4 * n);
                 IntVector iwork = new IntVector(n);
 
-                LapackRoutines.Dgbcon(norm, n, kl, ku, ab, ipiv, anorm,
+                RQ.O(norm, n, kl, ku, ab, ipiv, anorm,
                     out rcond, work, iwork, out info);
             }
         }
@@ -380,18 +380,18 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         public override void SymmetricDecompose(
             MatrixTriangle storageTriangle, int n, RealMatrix a, IntVector ipiv, out int info)
         {
-            int nb = LapackRoutines.Ilaenv(1, "DSYTRF",
+            int nb = RQ.Z(1, "DSYTRF",
                 ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1);
             int lwork = n * nb;
             RealVector work = new RealVector(lwork);
 
-            LapackRoutines.Dsytrf(storageTriangle, n, a, ipiv, work, lwork, out info);
+            RQ.O(storageTriangle, n, a, ipiv, work, lwork, out info);
         }
 
         public override void SymmetricSolve(
             MatrixTriangle storageTriangle, int n, int nrhs, RealMatrix a, IntVector ipiv, RealMatrix b, out int info)
         {
-            LapackRoutines.Dsytrs(storageTriangle, n, nrhs, a, ipiv, b, out info);
+            RQ.V(storageTriangle, n, nrhs, a, ipiv, b, out info);
         }
 
         public override void SymmetricInvert(
@@ -399,7 +399,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         {
             RealVector work = new RealVector(n);
 
-            LapackRoutines.Dsytri(storageTriangle, n, a, ipiv, work, out info);
+            RQ.O(storageTriangle, n, a, ipiv, work, out info);
         }
 
         public override void SymmetricEstimateCondition(
@@ -409,7 +409,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             RealVector work = new RealVector(2 * n);
             IntVector iwork = new IntVector(n);
 
-            LapackRoutines.Dsycon(storageTriangle, n, a, ipiv, anorm, out rcond, work, iwork, out info);
+            RQ.O(storageTriangle, n, a, ipiv, anorm, out rcond, work, iwork, out info);
         }
 
         /// <summary>
@@ -435,14 +435,14 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
 
                 // The workspace is raised to hold at least 2n plus the DSYTRD block size needed by
                 // the tridiagonal reduction.
-                lwork = Math.Max(lwork, 2 * n + LapackRoutines.Ilaenv(1, "DSYTRD",
+                lwork = Math.Max(lwork, 2 * n + RQ.Z(1, "DSYTRD",
                             ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1));
             }
 
             IntVector iwork = new IntVector(liwork);
             RealVector work = new RealVector(lwork);
 
-            LapackRoutines.Dsyevd(jobz, storageTriangle, n, a, w,
+            RQ.O(jobz, storageTriangle, n, a, w,
                 work, lwork, iwork, liwork, out info);
         }
         #endregion
@@ -463,12 +463,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 RealVector work = new RealVector(1);
 
                 // Query optimal workspace size
-                LapackRoutines.Dgeev(jobvl, jobvr, n, a, wr, wi, vl, vr, work, -1, out info);
+                RQ.Z(jobvl, jobvr, n, a, wr, wi, vl, vr, work, -1, out info);
 
                 // Extract result
                 int lwork = (int)work[0];
                 work = new RealVector(lwork);
-                LapackRoutines.Dgeev(jobvl, jobvr, n, a, wr, wi, vl, vr, work, lwork, out info);
+                RQ.Z(jobvl, jobvr, n, a, wr, wi, vl, vr, work, lwork, out info);
             }
         }
         #endregion

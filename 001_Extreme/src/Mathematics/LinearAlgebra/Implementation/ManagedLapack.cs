@@ -58,7 +58,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         {
             // Workspace is n times the block size reported for ZGETRI, so blocked inversion has
             // room for nb columns of n entries.
-            int nb = LapackRoutines.Ilaenv(1, "ZGETRI", " ", n, -1, -1, -1);
+            int nb = RQ.Z(1, "ZGETRI", " ", n, -1, -1, -1);
             int lwork = n * nb;
             ComplexVector work = new ComplexVector(lwork);
 
@@ -84,7 +84,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         {
             // The workspace is sized from the block size for ZGEQRF rather than from a workspace
             // query: n columns times nb.
-            int nb = LapackRoutines.Ilaenv(1, "ZGEQRF", " ", m, n, -1, -1);
+            int nb = RQ.Z(1, "ZGEQRF", " ", m, n, -1, -1);
             int lwork = n * nb;
             ComplexVector work = new ComplexVector(lwork);
 
@@ -100,14 +100,14 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             int nw = (side == MatrixOperationSide.Left) ? n : m;
             // The block size is capped at 64 and the side and transpose characters are passed as
             // the option string.
-            int nb = Math.Min(64, LapackRoutines.Ilaenv(1, "ZUNMQR",
+            int nb = Math.Min(64, RQ.Z(1, "ZUNMQR",
                 ToLapackChar(side).ToString() + ToLapackChar(trans).ToString(), m, n, k, -1));
             // nw is raised to at least 1 so an empty C still gets a nonempty workspace; for
             // example, with n = 0 on the left and nb = 32, lwork is 32.
             int lwork = Math.Max(1, nw) * nb;
             ComplexVector work = new ComplexVector(lwork);
 
-            LapackRoutines.Zunmqr(side, trans, m, n, k, a, tau, c, work, lwork, out info);
+            RQ.O(side, trans, m, n, k, a, tau, c, work, lwork, out info);
         }
         #endregion
 
@@ -117,13 +117,13 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             MatrixTriangle storageTriangle, TransposeOperation trans,
             MatrixDiagonal diag, int n, int nrhs, ComplexMatrix a, ComplexMatrix b, out int info)
         {
-            LapackRoutines.Ztrtrs(storageTriangle, trans, diag, n, nrhs, a, b, out info);
+            RQ.O(storageTriangle, trans, diag, n, nrhs, a, b, out info);
         }
 
         public override void TriangularInvert(
             MatrixTriangle storageTriangle, MatrixDiagonal diag, int n, ComplexMatrix a, out int info)
         {
-            LapackRoutines.Ztrtri(storageTriangle, diag, n, a, out info);
+            RQ.V(storageTriangle, diag, n, a, out info);
         }
 
         public override void TriangularEstimateCondition(
@@ -133,7 +133,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             ComplexVector work = new ComplexVector(2 * n);
             RealVector rwork = new RealVector(n);
 
-            LapackRoutines.Ztrcon(norm, storageTriangle, diag, n, a, out rcond, work, rwork, out info);
+            RQ.O(norm, storageTriangle, diag, n, a, out rcond, work, rwork, out info);
         }
         #endregion
 
@@ -142,18 +142,18 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         public override void CholeskyDecompose(
             MatrixTriangle storageTriangle, int n, ComplexMatrix a, out int info)
         {
-            LapackRoutines.Zpotrf(storageTriangle, n, a, out info);
+            RQ.AB(storageTriangle, n, a, out info);
         }
 
         public override void CholeskyInvert(MatrixTriangle storageTriangle, int n, ComplexMatrix a, out int info)
         {
-            LapackRoutines.Zpotri(storageTriangle, n, a, out info);
+            RQ.BB(storageTriangle, n, a, out info);
         }
 
         public override void CholeskySolve(
             MatrixTriangle storageTriangle, int n, int nrhs, ComplexMatrix a, ComplexMatrix b, out int info)
         {
-            LapackRoutines.Zpotrs(storageTriangle, n, nrhs, a, b, out info);
+            RQ.O(storageTriangle, n, nrhs, a, b, out info);
         }
 
         public override void CholeskyEstimateCondition(
@@ -162,7 +162,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             ComplexVector work = new ComplexVector(2 * n);
             RealVector rwork = new RealVector(n);
 
-            LapackRoutines.Zpocon(storageTriangle, n, a, aNorm, out rcond, work, rwork, out info);
+            RQ.O(storageTriangle, n, a, aNorm, out rcond, work, rwork, out info);
         }
         #endregion
 
@@ -173,18 +173,18 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         {
             // The block size for the Hermitian factorization depends on which triangle is stored,
             // so that character is passed as the option string.
-            int nb = LapackRoutines.Ilaenv(1, "ZHETRF",
+            int nb = RQ.Z(1, "ZHETRF",
                 ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1);
             int lwork = n * nb;
             ComplexVector work = new ComplexVector(lwork);
 
-            LapackRoutines.Zhetrf(storageTriangle, n, a, ipiv, work, lwork, out info);
+            RQ.O(storageTriangle, n, a, ipiv, work, lwork, out info);
         }
 
         public override void HermitianSolve(
             MatrixTriangle storageTriangle, int n, int nrhs, ComplexMatrix a, IntVector ipiv, ComplexMatrix b, out int info)
         {
-            LapackRoutines.Zhetrs(storageTriangle, n, nrhs, a, ipiv, b, out info);
+            RQ.O(storageTriangle, n, nrhs, a, ipiv, b, out info);
         }
 
         public override void HermitianInvert(MatrixTriangle storageTriangle, int n, ComplexMatrix a, IntVector ipiv, out int info)
@@ -193,7 +193,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             // argument.
             ComplexVector work = new ComplexVector(n);
 
-            LapackRoutines.Zhetri(storageTriangle, n, a, ipiv, work, out info);
+            RQ.O(storageTriangle, n, a, ipiv, work, out info);
         }
 
         public override void HermitianEstimateCondition(
@@ -201,7 +201,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         {
             ComplexVector work = new ComplexVector(2 * n);
 
-            LapackRoutines.Zhecon(storageTriangle, n, a, ipiv, anorm, out rcond, work, out info);
+            RQ.O(storageTriangle, n, a, ipiv, anorm, out rcond, work, out info);
         }
         #endregion
 
@@ -251,7 +251,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             IntVector iwork = new IntVector(1);
 
             // Query optimal workspace size
-            LapackRoutines.Zheevd(jobz, storageTriangle, n, a,
+            RQ.O(jobz, storageTriangle, n, a,
                 w, work, -1, rwork, -1, iwork, -1, out info);
 
             // Extract result
@@ -263,7 +263,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             rwork = new RealVector(lrwork);
             int liwork = iwork[0];
             iwork = new IntVector(liwork);
-            LapackRoutines.Zheevd(jobz, storageTriangle, n, a, w, work, lwork, rwork, lrwork,
+            RQ.O(jobz, storageTriangle, n, a, w, work, lwork, rwork, lrwork,
                 iwork, liwork, out info);
         }
 
@@ -292,7 +292,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         public override void BandLUDecompose(
             int m, int n, int kl, int ku, ComplexMatrix ab, IntVector ipiv, out int info)
         {
-            LapackRoutines.Zgbtrf(m, n, kl, ku, ab, ipiv, out info);
+            RQ.ZGBTRF(m, n, kl, ku, ab, ipiv, out info);
         }
 
         public override void BandLUSolve(TransposeOperation trans,
@@ -307,7 +307,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             ComplexVector work = new ComplexVector(2 * n);
             RealVector rwork = new RealVector(n);
 
-            LapackRoutines.Zgbcon(norm, n, kl, ku, ab, ipiv, anorm, out rcond,
+            RQ.ZGBCON(norm, n, kl, ku, ab, ipiv, anorm, out rcond,
                 work, rwork, out info);
         }
         #endregion
@@ -317,13 +317,13 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         public override void BandCholeskyDecompose(MatrixTriangle storageTriangle,
             int n, int kd, ComplexMatrix ab, out int info)
         {
-            LapackRoutines.Zpbtrf(storageTriangle, n, kd, ab, out info);
+            RQ.Z(storageTriangle, n, kd, ab, out info);
         }
 
         public override void BandCholeskySolve(
             MatrixTriangle storageTriangle, int n, int kd, int nrhs, ComplexMatrix ab, ComplexMatrix b, out int info)
         {
-            LapackRoutines.Zpbtrs(storageTriangle, n, kd, nrhs, ab, b, out info);
+            RQ.O(storageTriangle, n, kd, nrhs, ab, b, out info);
         }
 
         public override void BandCholeskyEstimateCondition(MatrixTriangle storageTriangle,
@@ -332,7 +332,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             ComplexVector work = new ComplexVector(2 * n);
             RealVector rwork = new RealVector(n);
 
-            LapackRoutines.Zpbcon(storageTriangle, n, kd, ab, anorm, out rcond, work, rwork, out info);
+            RQ.O(storageTriangle, n, kd, ab, anorm, out rcond, work, rwork, out info);
         }
         #endregion
 

@@ -52,7 +52,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 		{
 			// The workspace is sized as n times the block size that Ilaenv suggests for the
 			// routine named in the string.
-			int blockSize = GenericLapackRoutines<T>.Ilaenv(1, "ZGETRI", " ", n, -1, -1, -1);
+			int blockSize = BO<T>.Z(1, "ZGETRI", " ", n, -1, -1, -1);
 			int lwork = n * blockSize;
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(lwork);
 			GenericLapackRoutines<T>.Getri(n, a, ipiv, work, lwork, out info);
@@ -67,7 +67,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 
 		public override void QRDecompose(int m, int n, Array2D<Complex<T>> a, Array1D<Complex<T>> tau, out int info)
 		{
-			int blockSize = GenericLapackRoutines<T>.Ilaenv(1, "ZGEQRF", " ", m, n, -1, -1);
+			int blockSize = BO<T>.Z(1, "ZGEQRF", " ", m, n, -1, -1);
 			int lwork = n * blockSize;
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(lwork);
 			GenericLapackRoutines<T>.Geqrf(m, n, a, tau, work, lwork, out info);
@@ -81,7 +81,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			string options = ManagedLapack.ToLapackChar(side).ToString() + ManagedLapack.ToLapackChar(trans).ToString();
 			// The block size is capped at 64. Max(1, order) then keeps the buffer non-empty when
 			// the order is zero.
-			int blockSize = System.Math.Min(64, GenericLapackRoutines<T>.Ilaenv(1, "ZUNMQR", options, m, n, k, -1));
+			int blockSize = System.Math.Min(64, BO<T>.Z(1, "ZUNMQR", options, m, n, k, -1));
 			int lwork = System.Math.Max(1, order) * blockSize;
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(lwork);
 			GenericLapackRoutines<T>.Unmqr(side, trans, m, n, k, a, tau, c, work, lwork, out info);
@@ -94,7 +94,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 
 		public override void TriangularInvert(MatrixTriangle storageTriangle, MatrixDiagonal diag, int n, Array2D<Complex<T>> a, out int info)
 		{
-			GenericLapackRoutines<T>.Trtri(storageTriangle, diag, n, a, out info);
+			BO<T>.V(storageTriangle, diag, n, a, out info);
 		}
 
 		public override void TriangularEstimateCondition(MatrixNorm norm, MatrixTriangle storageTriangle, MatrixDiagonal diag, int n, Array2D<Complex<T>> a, out T rcond, out int info)
@@ -116,7 +116,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 
 		public override void CholeskySolve(MatrixTriangle storageTriangle, int n, int nrhs, Array2D<Complex<T>> a, Array2D<Complex<T>> b, out int info)
 		{
-			GenericLapackRoutines<T>.Potrs(storageTriangle, n, nrhs, a, b, out info);
+			BO<T>.O(storageTriangle, n, nrhs, a, b, out info);
 		}
 
 		public override void CholeskyEstimateCondition(MatrixTriangle storageTriangle, int n, Array2D<Complex<T>> a, T aNorm, out T rcond, out int info)
@@ -128,10 +128,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 
 		public override void HermitianDecompose(MatrixTriangle storageTriangle, int n, Array2D<Complex<T>> a, Array1D<int> ipiv, out int info)
 		{
-			int blockSize = GenericLapackRoutines<T>.Ilaenv(1, "ZHETRF", ManagedLapack.ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1);
+			int blockSize = BO<T>.Z(1, "ZHETRF", ManagedLapack.ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1);
 			int lwork = n * blockSize;
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(lwork);
-			GenericLapackRoutines<T>.Hetrf(storageTriangle, n, a, ipiv, work, lwork, out info);
+			BO<T>.O(storageTriangle, n, a, ipiv, work, lwork, out info);
 		}
 
 		public override void HermitianSolve(MatrixTriangle storageTriangle, int n, int nrhs, Array2D<Complex<T>> a, Array1D<int> ipiv, Array2D<Complex<T>> b, out int info)
@@ -142,13 +142,13 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 		public override void HermitianInvert(MatrixTriangle storageTriangle, int n, Array2D<Complex<T>> a, Array1D<int> ipiv, out int info)
 		{
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(n);
-			GenericLapackRoutines<T>.Hetri(storageTriangle, n, a, ipiv, work, out info);
+			BO<T>.O(storageTriangle, n, a, ipiv, work, out info);
 		}
 
 		public override void HermitianEstimateCondition(MatrixTriangle storageTriangle, int n, Array2D<Complex<T>> a, Array1D<int> ipiv, T anorm, out T rcond, out int info)
 		{
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(2 * n);
-			GenericLapackRoutines<T>.Hecon(storageTriangle, n, a, ipiv, anorm, out rcond, work, out info);
+			BO<T>.O(storageTriangle, n, a, ipiv, anorm, out rcond, work, out info);
 		}
 
 		public override void SingularValueDecompose(char jobz, int m, int n, Array2D<Complex<T>> a, Array1D<T> s, Array2D<Complex<T>> u, Array2D<Complex<T>> vt, out int info)
@@ -216,7 +216,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 		{
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(2 * n);
 			Array1D<T> rwork = new Array1D<T>(n);
-			GenericLapackRoutines<T>.Gbcon(norm, n, kl, ku, ab, ipiv, anorm, out rcond, work, rwork, out info);
+			BO<T>.O(norm, n, kl, ku, ab, ipiv, anorm, out rcond, work, rwork, out info);
 		}
 
 		public override void BandCholeskyDecompose(MatrixTriangle uplo, int n, int kd, Array2D<Complex<T>> ab, out int info)
@@ -287,7 +287,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			}
 			else
 			{
-				int blockSize = GenericLapackRoutines<T>.Ilaenv(1, "DGETRI", " ", n, -1, -1, -1);
+				int blockSize = BO<T>.Z(1, "DGETRI", " ", n, -1, -1, -1);
 				int lwork = n * blockSize;
 				Array1D<T> work = new Array1D<T>(lwork);
 				GenericLapackRoutines<T>.Getri(n, a, ipiv, work, lwork, out info);
@@ -311,7 +311,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			}
 			else
 			{
-				int blockSize = GenericLapackRoutines<T>.Ilaenv(1, "DGEQRF", " ", m, n, -1, -1);
+				int blockSize = BO<T>.Z(1, "DGEQRF", " ", m, n, -1, -1);
 				int lwork = n * blockSize;
 				Array1D<T> work = new Array1D<T>(lwork);
 				GenericLapackRoutines<T>.Geqrf(m, n, a, tau, work, lwork, out info);
@@ -335,7 +335,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 				}
 				else
 				{
-					int blockSize = GenericLapackRoutines<T>.Ilaenv(1, "DGEQRF", " ", m, n, -1, -1);
+					int blockSize = BO<T>.Z(1, "DGEQRF", " ", m, n, -1, -1);
 					// For n = 10 and a block size of 32, this gives 2 * 10 + 11 * 32 = 372.
 					lwork = 2 * n + (n + 1) * blockSize;
 				}
@@ -351,39 +351,39 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			// value.
 			trans &= Operations<T>.TransposeMask;
 			string options = ManagedLapack.ToLapackChar(side).ToString() + ManagedLapack.ToLapackChar(trans).ToString();
-			int blockSize = System.Math.Min(64, GenericLapackRoutines<T>.Ilaenv(1, "DORMQR", options, m, n, k, -1));
+			int blockSize = System.Math.Min(64, BO<T>.Z(1, "DORMQR", options, m, n, k, -1));
 			// Here the block size is computed before the order. The result is the same as in the
 			// complex version.
 			int order = side == MatrixOperationSide.Left ? n : m;
 			int lwork = System.Math.Max(1, order) * blockSize;
 			Array1D<T> work = new Array1D<T>(lwork);
-			GenericLapackRoutines<T>.Ormqr(side, trans, m, n, k, a, tau, c, work, lwork, out info);
+			BO<T>.DORMQR(side, trans, m, n, k, a, tau, c, work, lwork, out info);
 		}
 
 		public override void SymmetricDecompose(MatrixTriangle storageTriangle, int n, Array2D<T> a, Array1D<int> ipiv, out int info)
 		{
-			int blockSize = GenericLapackRoutines<T>.Ilaenv(1, "DSYTRF", ManagedLapack.ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1);
+			int blockSize = BO<T>.Z(1, "DSYTRF", ManagedLapack.ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1);
 			int lwork = n * blockSize;
 			Array1D<T> work = new Array1D<T>(lwork);
-			GenericLapackRoutines<T>.Sytrf(storageTriangle, n, a, ipiv, work, lwork, out info);
+			BO<T>.O(storageTriangle, n, a, ipiv, work, lwork, out info);
 		}
 
 		public override void SymmetricSolve(MatrixTriangle storageTriangle, int n, int nrhs, Array2D<T> a, Array1D<int> ipiv, Array2D<T> b, out int info)
 		{
-			GenericLapackRoutines<T>.Sytrs(storageTriangle, n, nrhs, a, ipiv, b, out info);
+			BO<T>.V(storageTriangle, n, nrhs, a, ipiv, b, out info);
 		}
 
 		public override void SymmetricInvert(MatrixTriangle storageTriangle, int n, Array2D<T> a, Array1D<int> ipiv, out int info)
 		{
 			Array1D<T> work = new Array1D<T>(n);
-			GenericLapackRoutines<T>.Sytri(storageTriangle, n, a, ipiv, work, out info);
+			BO<T>.O(storageTriangle, n, a, ipiv, work, out info);
 		}
 
 		public override void SymmetricEstimateCondition(MatrixTriangle storageTriangle, int n, Array2D<T> a, Array1D<int> ipiv, T anorm, out T rcond, out int info)
 		{
 			Array1D<T> work = new Array1D<T>(2 * n);
 			Array1D<int> iwork = new Array1D<int>(n);
-			GenericLapackRoutines<T>.Sycon(storageTriangle, n, a, ipiv, anorm, out rcond, work, iwork, out info);
+			BO<T>.O(storageTriangle, n, a, ipiv, anorm, out rcond, work, iwork, out info);
 		}
 
 		public override void TriangularInvert(MatrixTriangle storageTriangle, MatrixDiagonal diag, int n, Array2D<T> a, out int info)
@@ -570,11 +570,11 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 				}
 				// The length is raised, if needed, to 2n plus the DSYTRD block size, so the
 				// tridiagonal reduction has room for its blocked path.
-				lwork = System.Math.Max(lwork, 2 * n + GenericLapackRoutines<T>.Ilaenv(1, "DSYTRD", ManagedLapack.ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1));
+				lwork = System.Math.Max(lwork, 2 * n + BO<T>.Z(1, "DSYTRD", ManagedLapack.ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1));
 			}
 			Array1D<int> iwork = new Array1D<int>(liwork);
 			Array1D<T> work = new Array1D<T>(lwork);
-			GenericLapackRoutines<T>.Syevd(jobz, storageTriangle, n, a, w, work, lwork, iwork, liwork, out info);
+			BO<T>.O(jobz, storageTriangle, n, a, w, work, lwork, iwork, liwork, out info);
 		}
 
 		public override void EigenvalueDecompose(char jobvl, char jobvr, int n, Array2D<T> a, Array1D<T> wr, Array1D<T> wi, Array2D<T> vl, Array2D<T> vr, out int info)
