@@ -110,12 +110,12 @@ Partial Module ButtonLabelTable
                 state.SetBounds(88, 245)
                 items(2) = state.AddButton(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(560037), StringTable.Lookup(560080))
                 state.Deactivate()
-                items(4) = state.AddButton(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(560179), StringTable.Lookup(560222), 0, 348)
+                items(4) = state.AddButton2(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(560179), StringTable.Lookup(560222), 0, 348)
                 state.Activate()
 
                 items(179) = state.AddButton(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(560037), StringTable.Lookup(560295))
                 state.Deactivate()
-                items(180) = state.AddButton(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(560386), StringTable.Lookup(560429), 0, 348)
+                items(180) = state.AddButton2(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(560386), StringTable.Lookup(560429), 0, 348)
                 state.Activate()
 
                 items(305) = state.BuildSubHeading(StringTable.Lookup(560498))

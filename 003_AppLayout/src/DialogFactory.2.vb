@@ -110,7 +110,7 @@ Partial Module DialogFactory
                 ' Deactivate and Activate always come as a pair around exactly one control. Keep
                 ' them paired so every later control in the case is added after Activate.
                 panel.Deactivate()
-                items(46) = panel.AddButton(Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
+                items(46) = panel.AddButton2(Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
                 panel.Activate()
 
                 'Style
@@ -259,7 +259,7 @@ Partial Module DialogFactory
                 items(28) = panel.AddCheckBox(StringTable.Lookup(563712), 1, 1483, StringTable.Lookup(599391))
 
                 panel.Deactivate()
-                items(46) = panel.AddButton(Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
+                items(46) = panel.AddButton2(Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
                 panel.Activate()
 
                 'Style
@@ -391,7 +391,7 @@ Partial Module DialogFactory
                 items(28) = panel.AddCheckBox(StringTable.Lookup(563712), 1, 1483, StringTable.Lookup(599391))
 
                 panel.Deactivate()
-                items(46) = panel.AddButton(Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
+                items(46) = panel.AddButton2(Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
                 panel.Activate()
 
                 'Style
@@ -518,7 +518,7 @@ Partial Module DialogFactory
                 items(28) = panel.AddCheckBox(StringTable.Lookup(563712), 1, 1483, StringTable.Lookup(599391))
 
                 panel.Deactivate()
-                items(46) = panel.AddButton(Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
+                items(46) = panel.AddButton2(Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
                 panel.Activate()
 
                 'Style
@@ -681,7 +681,7 @@ Partial Module DialogFactory
                 panel.Deactivate()
                 ' The deactivated combo is stored in items(144) here, in items(112) in the other
                 ' regression cases and in items(46) in the ANOVA cases.
-                items(144) = panel.AddButton(Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
+                items(144) = panel.AddButton2(Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
                 panel.Activate()
 
                 'Style
@@ -805,7 +805,7 @@ Partial Module DialogFactory
 
                 items(28) = panel.AddCheckBox(StringTable.Lookup(563712), 1, 1483, StringTable.Lookup(605755))
                 panel.Deactivate()
-                items(112) = panel.AddButton(Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
+                items(112) = panel.AddButton2(Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
                 panel.Activate()
 
                 'Style
@@ -886,7 +886,7 @@ Partial Module DialogFactory
                 ' has to look there.
                 items(313) = panel.AddCheckBox(StringTable.Lookup(563712), 1, 1483, StringTable.Lookup(605755))
                 panel.Deactivate()
-                items(112) = panel.AddButton(Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
+                items(112) = panel.AddButton2(Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
                 panel.Activate()
 
                 'Style
@@ -966,7 +966,7 @@ Partial Module DialogFactory
                 ' The check box takes slot 314, the highest index in this case.
                 items(314) = panel.AddCheckBox(StringTable.Lookup(563712), 1, 1483, StringTable.Lookup(605755))
                 panel.Deactivate()
-                items(112) = panel.AddButton(Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
+                items(112) = panel.AddButton2(Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
                 panel.Activate()
 
                 'Style
@@ -1044,7 +1044,7 @@ Partial Module DialogFactory
 
                 items(28) = panel.AddCheckBox(StringTable.Lookup(563712), 1, 1483, StringTable.Lookup(605755))
                 panel.Deactivate()
-                items(112) = panel.AddButton(Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
+                items(112) = panel.AddButton2(Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
                 panel.Activate()
 
                 'Style

@@ -100,7 +100,7 @@ Module LayoutBuilder3
                 ' text is empty and its next argument is 0.
                 state.Deactivate()
 
-                items(144) = state.AddButton(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
+                items(144) = state.AddButton2(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
 
                 state.Activate()
 
@@ -236,7 +236,7 @@ Module LayoutBuilder3
 
                 state.Deactivate()
 
-                items(144) = state.AddButton(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
+                items(144) = state.AddButton2(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
 
                 state.Activate()
 
@@ -364,7 +364,7 @@ Module LayoutBuilder3
 
                 state.Deactivate()
 
-                items(144) = state.AddButton(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
+                items(144) = state.AddButton2(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
 
                 state.Activate()
 

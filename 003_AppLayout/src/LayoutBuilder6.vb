@@ -112,7 +112,7 @@ Module LayoutBuilder6
                 ' added between them falls inside the same bracket.
                 panel.Deactivate()
 
-                items(46) = panel.AddSelector(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
+                items(46) = panel.AddButton2(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
 
                 panel.Activate()
 
@@ -128,9 +128,9 @@ Module LayoutBuilder6
 
                 items(338) = panel.BuildHeading(StringTable.Lookup(609212))
 
-                items(305) = panel.AddSelector(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(609251), StringTable.Lookup(609280), 120, 0, 140)
+                items(305) = panel.AddButton2(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(609251), StringTable.Lookup(609280), 120, 0, 140)
                 items(301) = panel.BuildHeading(StringTable.Lookup(564143))
-                items(13) = panel.AddSelector(PASS_15.Enums._ButtonType.TextBox2, StringTable.Lookup(564164), StringTable.Lookup(564175), 510, 0, 80)
+                items(13) = panel.AddButton2(PASS_15.Enums._ButtonType.TextBox2, StringTable.Lookup(564164), StringTable.Lookup(564175), 510, 0, 80)
 
                 ' These are the only ids fields set before the call. AddWideRow receives both
                 ' items and panel.

@@ -168,7 +168,7 @@ Module LayoutScreens
 
                 ' This combo box has an empty second text. It is the single item placed between
                 ' the Deactivate and Activate around it.
-                labels(112) = panel.AddButton(PASS_15.Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
+                labels(112) = panel.AddButton2(PASS_15.Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
 
                 panel.Activate()
                 ' LoadEntryValues receives the whole labels table and the panel. It runs after the
@@ -370,7 +370,7 @@ Module LayoutScreens
                 labels(28) = panel.AddCheckBox(ResourceStrings.Lookup(563712), 1, 1483, ResourceStrings.Lookup(605755))
                 panel.Deactivate()
 
-                labels(112) = panel.AddButton(PASS_15.Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
+                labels(112) = panel.AddButton2(PASS_15.Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
 
                 panel.Activate()
                 LabelLayout.LoadEntryValues(Layouts.PageKinds.Header, labels, panel)
@@ -555,7 +555,7 @@ Module LayoutScreens
                 labels(325) = panel.AddCheckBox(ResourceStrings.Lookup(563712), 1, 1483, ResourceStrings.Lookup(605755))
                 panel.Deactivate()
 
-                labels(112) = panel.AddButton(PASS_15.Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
+                labels(112) = panel.AddButton2(PASS_15.Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
 
                 panel.Activate()
                 ' Footer is passed here, where screens 203 and 202 pass Header. labels(90) is
@@ -721,7 +721,7 @@ Module LayoutScreens
                 labels(325) = panel.AddCheckBox(ResourceStrings.Lookup(563712), 1, 1483, ResourceStrings.Lookup(605755))
                 panel.Deactivate()
 
-                labels(112) = panel.AddButton(PASS_15.Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
+                labels(112) = panel.AddButton2(PASS_15.Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
 
                 panel.Activate()
                 LabelLayout.LoadEntryValues(Layouts.PageKinds.Footer, labels, panel)

@@ -41,7 +41,7 @@ Module PageBuilder
                 keys(8) = panel.AddRangeInput(PASS_15.Enums._RangeType.Power, StringTable.Lookup(559391), StringTable.Lookup(559404), 1286, 2747)
                 keys(7) = panel.AddRangeInput(PASS_15.Enums._RangeType.Alpha, StringTable.Lookup(559413), StringTable.Lookup(559426), 311, 1029)
                 keys(293) = panel.BuildHeading(StringTable.Lookup(614404))
-                keys(2) = panel.AddButton(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(651056), StringTable.Lookup(9035), 350, 3606, 100)
+                keys(2) = panel.AddComboBox(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(651056), StringTable.Lookup(9035), 350, 3606, 100)
                 keys(6) = panel.AddButton(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(694763), StringTable.Lookup(697133), 600, 3607)
                 keys(5) = panel.AddRangeInput(PASS_15.Enums._RangeType.NGroup, StringTable.Lookup(697144), StringTable.Lookup(323363), 351, 3605)
                 keys(294) = panel.BuildHeading(StringTable.Lookup(559948))
@@ -535,7 +535,7 @@ Module PageBuilder
                 keys(34) = panel.AddRangeInput(PASS_15.Enums._RangeType.RateRatio, StringTable.Lookup(753847), StringTable.Lookup(598268), 1225, 3538)
                 keys(36) = panel.AddListEntry(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(753847), 0, 2210, 3539, "", 120)
 
-                keys(45) = panel.AddButton(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(753900), StringTable.Lookup(20279), 339, 3546, 120)
+                keys(45) = panel.AddComboBox(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(753900), StringTable.Lookup(20279), 339, 3546, 120)
                 keys(111) = panel.BuildSubHeading(StringTable.Lookup(753947))
                 ' The last input before the second group, keyed 42. Page 367 uses key 42 for a
                 ' label instead, so key meanings are per page.

@@ -62,7 +62,7 @@ Module PageLayouts2
                 ' added inside the pair would be built between those two calls as well.
                 panel.Deactivate()
 
-                rows(46) = panel.AddButton(_ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
+                rows(46) = panel.AddButton2(_ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
                 panel.Activate()
                 LabelLayout.LoadEntryValues(Layouts.PageKinds.Footer, rows, panel)
                 rows(90) = panel.AddDefaultCheckBox()
@@ -135,7 +135,7 @@ Module PageLayouts2
                 rows(28) = panel.AddCheckBox(ResourceStrings.Lookup(563712), 1, 1483, ResourceStrings.Lookup(599391))
                 panel.Deactivate()
 
-                rows(46) = panel.AddButton(_ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
+                rows(46) = panel.AddButton2(_ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
                 panel.Activate()
                 LabelLayout.LoadEntryValues(Layouts.PageKinds.Footer, rows, panel)
                 rows(90) = panel.AddDefaultCheckBox()
@@ -266,7 +266,7 @@ Module PageLayouts2
                 rows(28) = panel.AddCheckBox(ResourceStrings.Lookup(563712), 1, 1483, ResourceStrings.Lookup(599391))
                 panel.Deactivate()
 
-                rows(46) = panel.AddButton(_ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
+                rows(46) = panel.AddButton2(_ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
                 panel.Activate()
                 ' Only Slot106 is set before scope is passed on. This is the only screen that
                 ' passes a scope and PageKinds.Header. The others call LoadEntryValues with
@@ -396,7 +396,7 @@ Module PageLayouts2
                 rows(28) = panel.AddCheckBox(ResourceStrings.Lookup(563712), 1, 1483, ResourceStrings.Lookup(599391))
                 panel.Deactivate()
 
-                rows(46) = panel.AddButton(_ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
+                rows(46) = panel.AddButton2(_ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
                 panel.Activate()
 
                 LabelLayout.LoadEntryValues(Layouts.PageKinds.Footer, rows, panel)
@@ -490,7 +490,7 @@ Module PageLayouts2
                 rows(28) = panel.AddCheckBox(ResourceStrings.Lookup(563712), 1, 1483, ResourceStrings.Lookup(599391))
                 panel.Deactivate()
 
-                rows(46) = panel.AddButton(_ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
+                rows(46) = panel.AddButton2(_ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
                 panel.Activate()
 
                 LabelLayout.LoadEntryValues(Layouts.PageKinds.Footer, rows, panel)

@@ -260,7 +260,7 @@ Friend Module ScreenLayout
                 items(47) = panel.AddCheckBox(StringTable.Lookup(627415), 1, 1450)
                 items(28) = panel.AddCheckBox(StringTable.Lookup(563712), 1, 1483, StringTable.Lookup(605755))
                 panel.Deactivate()
-                items(112) = panel.AddButton(Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
+                items(112) = panel.AddButton2(Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
                 panel.Activate()
                 Dim entryScope As LabelLayout.EntryScope
                 With entryScope
@@ -477,7 +477,7 @@ Friend Module ScreenLayout
                 items(47) = panel.AddCheckBox(StringTable.Lookup(627415), 1, 1450)
                 items(28) = panel.AddCheckBox(StringTable.Lookup(563712), 1, 1483, StringTable.Lookup(605755))
                 panel.Deactivate()
-                items(112) = panel.AddButton(Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
+                items(112) = panel.AddButton2(Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
                 panel.Activate()
                 Dim entryScope As LabelLayout.EntryScope
                 With entryScope
@@ -674,7 +674,7 @@ Friend Module ScreenLayout
                 items(47) = panel.AddCheckBox(StringTable.Lookup(627415), 1, 1450)
                 items(28) = panel.AddCheckBox(StringTable.Lookup(563712), 1, 1483, StringTable.Lookup(605755))
                 panel.Deactivate()
-                items(112) = panel.AddButton(Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
+                items(112) = panel.AddButton2(Enums._ButtonType.ComboBox2, StringTable.Lookup(599402), "", 0, 205)
                 panel.Activate()
                 Dim entryScope As LabelLayout.EntryScope
                 With entryScope

@@ -239,38 +239,38 @@ Module ScreenLayoutFactory
                 ' The inputs in this group pass U_S.Indent + 10 and U_S.Margin - 10. Their offsets
                 ' are taken from the current Indent and Margin at the time of the call, so they
                 ' follow any change to those values.
-                U_Name_Array(323) = U_S.AddRangeInput(PASS_15.Enums._RangeType.NCHaz_H2, StringTable.Lookup(593258), StringTable.Lookup(593285), U_S.Indent + 10, U_S.Margin - 10)
+                U_Name_Array(323) = U_S.AddMultiValue(PASS_15.Enums._RangeType.NCHaz_H2, StringTable.Lookup(593258), StringTable.Lookup(593285), U_S.Indent + 10, U_S.Margin - 10)
 
                 U_Name_Array(530) = U_S.AddButton(PASS_15.Enums._ButtonType.List_42, StringTable.Lookup(593360), StringTable.Lookup(593383), 200, U_S.Indent + 10, U_S.Margin - 10)
 
-                U_Name_Array(215) = U_S.AddRangeInput(PASS_15.Enums._RangeType.NCHaz_T2, StringTable.Lookup(593464), StringTable.Lookup(593491), U_S.Indent + 10, U_S.Margin - 10)
+                U_Name_Array(215) = U_S.AddMultiValue(PASS_15.Enums._RangeType.NCHaz_T2, StringTable.Lookup(593464), StringTable.Lookup(593491), U_S.Indent + 10, U_S.Margin - 10)
 
                 U_Name_Array(216) = U_S.AddButton(PASS_15.Enums._ButtonType.List_42, StringTable.Lookup(593566), StringTable.Lookup(593589), 200, U_S.Indent + 10, U_S.Margin - 10)
 
-                U_Name_Array(226) = U_S.AddRangeInput(PASS_15.Enums._RangeType.NCHaz_S2, StringTable.Lookup(593670), StringTable.Lookup(593697), U_S.Indent + 10, U_S.Margin - 10)
+                U_Name_Array(226) = U_S.AddMultiValue(PASS_15.Enums._RangeType.NCHaz_S2, StringTable.Lookup(593670), StringTable.Lookup(593697), U_S.Indent + 10, U_S.Margin - 10)
 
                 U_Name_Array(227) = U_S.AddButton(PASS_15.Enums._ButtonType.List_42, StringTable.Lookup(593782), StringTable.Lookup(593805), 200, U_S.Indent + 10, U_S.Margin - 10)
 
-                U_Name_Array(236) = U_S.AddRangeInput(PASS_15.Enums._RangeType.NCHaz_M2, StringTable.Lookup(593886), StringTable.Lookup(593913), U_S.Indent + 10, U_S.Margin - 10)
+                U_Name_Array(236) = U_S.AddMultiValue(PASS_15.Enums._RangeType.NCHaz_M2, StringTable.Lookup(593886), StringTable.Lookup(593913), U_S.Indent + 10, U_S.Margin - 10)
 
-                U_Name_Array(237) = U_S.AddButton(PASS_15.Enums._ButtonType.List_42, StringTable.Lookup(593994), StringTable.Lookup(594017), U_S.Indent + 10, U_S.Margin - 10)
+                U_Name_Array(237) = U_S.AddButton2(PASS_15.Enums._ButtonType.List_42, StringTable.Lookup(593994), StringTable.Lookup(594017), U_S.Indent + 10, U_S.Margin - 10)
 
                 ' 313 opens the group-1 rows, just as 312 opens the group-2 rows above.
                 U_Name_Array(313) = U_S.AddRangeProp(PASS_15.Enums._RangeType.Prop_GE0_LT1, StringTable.Lookup(594098), StringTable.Lookup(594121))
 
-                U_Name_Array(324) = U_S.AddRangeInput(PASS_15.Enums._RangeType.NCHaz_H1, StringTable.Lookup(594196), StringTable.Lookup(594223), U_S.Indent + 10, U_S.Margin - 10)
+                U_Name_Array(324) = U_S.AddMultiValue(PASS_15.Enums._RangeType.NCHaz_H1, StringTable.Lookup(594196), StringTable.Lookup(594223), U_S.Indent + 10, U_S.Margin - 10)
 
                 U_Name_Array(531) = U_S.AddButton(PASS_15.Enums._ButtonType.List_42, StringTable.Lookup(594302), StringTable.Lookup(594325), 200, U_S.Indent + 10, U_S.Margin - 10)
 
-                U_Name_Array(217) = U_S.AddRangeInput(PASS_15.Enums._RangeType.NCHaz_T1, StringTable.Lookup(594406), StringTable.Lookup(594433), U_S.Indent + 10, U_S.Margin - 10)
+                U_Name_Array(217) = U_S.AddMultiValue(PASS_15.Enums._RangeType.NCHaz_T1, StringTable.Lookup(594406), StringTable.Lookup(594433), U_S.Indent + 10, U_S.Margin - 10)
 
                 U_Name_Array(218) = U_S.AddButton(PASS_15.Enums._ButtonType.List_42, StringTable.Lookup(594512), StringTable.Lookup(594535), 200, U_S.Indent + 10, U_S.Margin - 10)
 
-                U_Name_Array(228) = U_S.AddRangeInput(PASS_15.Enums._RangeType.NCHaz_S1, StringTable.Lookup(594616), StringTable.Lookup(594643), U_S.Indent + 10, U_S.Margin - 10)
+                U_Name_Array(228) = U_S.AddMultiValue(PASS_15.Enums._RangeType.NCHaz_S1, StringTable.Lookup(594616), StringTable.Lookup(594643), U_S.Indent + 10, U_S.Margin - 10)
 
                 U_Name_Array(229) = U_S.AddButton(PASS_15.Enums._ButtonType.List_42, StringTable.Lookup(594720), StringTable.Lookup(594743), 200, U_S.Indent + 10, U_S.Margin - 10)
 
-                U_Name_Array(238) = U_S.AddRangeInput(PASS_15.Enums._RangeType.NCHaz_M1, StringTable.Lookup(594824), StringTable.Lookup(594851), U_S.Indent + 10, U_S.Margin - 10)
+                U_Name_Array(238) = U_S.AddMultiValue(PASS_15.Enums._RangeType.NCHaz_M1, StringTable.Lookup(594824), StringTable.Lookup(594851), U_S.Indent + 10, U_S.Margin - 10)
 
                 U_Name_Array(239) = U_S.AddButton(PASS_15.Enums._ButtonType.List_42, StringTable.Lookup(594936), StringTable.Lookup(594959), 200, U_S.Indent + 10, U_S.Margin - 10)
 
@@ -740,37 +740,37 @@ Module ScreenLayoutFactory
 
                 U_Name_Array(312) = U_S.AddRangeProp(PASS_15.Enums._RangeType.Prop_GE0_LT1, StringTable.Lookup(593164), StringTable.Lookup(593187))
 
-                U_Name_Array(323) = U_S.AddRangeInput(PASS_15.Enums._RangeType.NCHaz_H2, StringTable.Lookup(593258), StringTable.Lookup(593285), U_S.Indent + 10, U_S.Margin - 10)
+                U_Name_Array(323) = U_S.AddMultiValue(PASS_15.Enums._RangeType.NCHaz_H2, StringTable.Lookup(593258), StringTable.Lookup(593285), U_S.Indent + 10, U_S.Margin - 10)
 
                 U_Name_Array(530) = U_S.AddButton(PASS_15.Enums._ButtonType.List_42, StringTable.Lookup(593360), StringTable.Lookup(593383), 200, U_S.Indent + 10, U_S.Margin - 10)
 
-                U_Name_Array(215) = U_S.AddRangeInput(PASS_15.Enums._RangeType.NCHaz_T2, StringTable.Lookup(593464), StringTable.Lookup(593491), U_S.Indent + 10, U_S.Margin - 10)
+                U_Name_Array(215) = U_S.AddMultiValue(PASS_15.Enums._RangeType.NCHaz_T2, StringTable.Lookup(593464), StringTable.Lookup(593491), U_S.Indent + 10, U_S.Margin - 10)
 
                 U_Name_Array(216) = U_S.AddButton(PASS_15.Enums._ButtonType.List_42, StringTable.Lookup(593566), StringTable.Lookup(593589), 200, U_S.Indent + 10, U_S.Margin - 10)
 
-                U_Name_Array(226) = U_S.AddRangeInput(PASS_15.Enums._RangeType.NCHaz_S2, StringTable.Lookup(593670), StringTable.Lookup(593697), U_S.Indent + 10, U_S.Margin - 10)
+                U_Name_Array(226) = U_S.AddMultiValue(PASS_15.Enums._RangeType.NCHaz_S2, StringTable.Lookup(593670), StringTable.Lookup(593697), U_S.Indent + 10, U_S.Margin - 10)
 
                 U_Name_Array(227) = U_S.AddButton(PASS_15.Enums._ButtonType.List_42, StringTable.Lookup(593782), StringTable.Lookup(593805), 200, U_S.Indent + 10, U_S.Margin - 10)
 
-                U_Name_Array(236) = U_S.AddRangeInput(PASS_15.Enums._RangeType.NCHaz_M2, StringTable.Lookup(593886), StringTable.Lookup(593913), U_S.Indent + 10, U_S.Margin - 10)
+                U_Name_Array(236) = U_S.AddMultiValue(PASS_15.Enums._RangeType.NCHaz_M2, StringTable.Lookup(593886), StringTable.Lookup(593913), U_S.Indent + 10, U_S.Margin - 10)
 
-                U_Name_Array(237) = U_S.AddButton(PASS_15.Enums._ButtonType.List_42, StringTable.Lookup(593994), StringTable.Lookup(594017), U_S.Indent + 10, U_S.Margin - 10)
+                U_Name_Array(237) = U_S.AddButton2(PASS_15.Enums._ButtonType.List_42, StringTable.Lookup(593994), StringTable.Lookup(594017), U_S.Indent + 10, U_S.Margin - 10)
 
                 U_Name_Array(313) = U_S.AddRangeProp(PASS_15.Enums._RangeType.Prop_GE0_LT1, StringTable.Lookup(594098), StringTable.Lookup(594121))
 
-                U_Name_Array(324) = U_S.AddRangeInput(PASS_15.Enums._RangeType.NCHaz_H1, StringTable.Lookup(594196), StringTable.Lookup(594223), U_S.Indent + 10, U_S.Margin - 10)
+                U_Name_Array(324) = U_S.AddMultiValue(PASS_15.Enums._RangeType.NCHaz_H1, StringTable.Lookup(594196), StringTable.Lookup(594223), U_S.Indent + 10, U_S.Margin - 10)
 
                 U_Name_Array(531) = U_S.AddButton(PASS_15.Enums._ButtonType.List_42, StringTable.Lookup(594302), StringTable.Lookup(594325), 200, U_S.Indent + 10, U_S.Margin - 10)
 
-                U_Name_Array(217) = U_S.AddRangeInput(PASS_15.Enums._RangeType.NCHaz_T1, StringTable.Lookup(594406), StringTable.Lookup(594433), U_S.Indent + 10, U_S.Margin - 10)
+                U_Name_Array(217) = U_S.AddMultiValue(PASS_15.Enums._RangeType.NCHaz_T1, StringTable.Lookup(594406), StringTable.Lookup(594433), U_S.Indent + 10, U_S.Margin - 10)
 
                 U_Name_Array(218) = U_S.AddButton(PASS_15.Enums._ButtonType.List_42, StringTable.Lookup(594512), StringTable.Lookup(594535), 200, U_S.Indent + 10, U_S.Margin - 10)
 
-                U_Name_Array(228) = U_S.AddRangeInput(PASS_15.Enums._RangeType.NCHaz_S1, StringTable.Lookup(594616), StringTable.Lookup(594643), U_S.Indent + 10, U_S.Margin - 10)
+                U_Name_Array(228) = U_S.AddMultiValue(PASS_15.Enums._RangeType.NCHaz_S1, StringTable.Lookup(594616), StringTable.Lookup(594643), U_S.Indent + 10, U_S.Margin - 10)
 
                 U_Name_Array(229) = U_S.AddButton(PASS_15.Enums._ButtonType.List_42, StringTable.Lookup(594720), StringTable.Lookup(594743), 200, U_S.Indent + 10, U_S.Margin - 10)
 
-                U_Name_Array(238) = U_S.AddRangeInput(PASS_15.Enums._RangeType.NCHaz_M1, StringTable.Lookup(594824), StringTable.Lookup(594851), U_S.Indent + 10, U_S.Margin - 10)
+                U_Name_Array(238) = U_S.AddMultiValue(PASS_15.Enums._RangeType.NCHaz_M1, StringTable.Lookup(594824), StringTable.Lookup(594851), U_S.Indent + 10, U_S.Margin - 10)
 
                 U_Name_Array(239) = U_S.AddButton(PASS_15.Enums._ButtonType.List_42, StringTable.Lookup(594936), StringTable.Lookup(594959), 200, U_S.Indent + 10, U_S.Margin - 10)
 

@@ -59,7 +59,7 @@ Module ScreenLayouts2
                 ' The combo box in slot 112 is the only control in this group built deactivated.
                 ' Keep Activate right after it.
                 panel.Deactivate()
-                entries(112) = panel.AddButton(Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
+                entries(112) = panel.AddButton2(Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
                 panel.Activate()
                 ' When this call runs, every slot assigned below it is still Nothing. This call
                 ' and the row helpers further down receive the whole array, so a slot left
@@ -114,7 +114,7 @@ Module ScreenLayouts2
                 entries(28) = panel.AddCheckBox(ResourceStrings.Lookup(563712), 1, 1483, ResourceStrings.Lookup(605755))
                 ' Same deactivated slot-112 combo box as screen 12. Activate must follow it.
                 panel.Deactivate()
-                entries(112) = panel.AddButton(Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
+                entries(112) = panel.AddButton2(Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
                 panel.Activate()
                 LabelLayout.LoadEntryValues(Layouts.PageKinds.MasterPeriodID, entries, panel)
                 entries(90) = panel.AddDefaultCheckBox()
@@ -211,7 +211,7 @@ Module ScreenLayouts2
                 panel.Deactivate()
                 ' Slot 112 is already taken by the SD_V1 range field above, so this deactivated
                 ' combo box uses slot 144 on this screen.
-                entries(144) = panel.AddButton(Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
+                entries(144) = panel.AddButton2(Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
                 panel.Activate()
                 ' Screens 14 and 15 load with MasterITPeriodID. Screens 12, 13 and 16 use
                 ' MasterPeriodID.
@@ -311,7 +311,7 @@ Module ScreenLayouts2
                 ' Slot 144 holds the deactivated combo box here as on screen 14, because both
                 ' screens use slot 112 differently from screens 12 and 13.
                 panel.Deactivate()
-                entries(144) = panel.AddButton(Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
+                entries(144) = panel.AddButton2(Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
                 panel.Activate()
                 LabelLayout.LoadEntryValues(Layouts.PageKinds.MasterITPeriodID, entries, panel)
                 entries(90) = panel.AddDefaultCheckBox()
@@ -377,7 +377,7 @@ Module ScreenLayouts2
                 entries(28) = panel.AddCheckBox(ResourceStrings.Lookup(563712), 1, 1483, ResourceStrings.Lookup(647440))
                 panel.Deactivate()
                 ' Screen 16 uses slot 144 for this combo box, although slot 112 is free here.
-                entries(144) = panel.AddButton(Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
+                entries(144) = panel.AddButton2(Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
                 panel.Activate()
                 LabelLayout.LoadEntryValues(Layouts.PageKinds.MasterPeriodID, entries, panel)
                 entries(90) = panel.AddDefaultCheckBox()

@@ -126,7 +126,7 @@ Module StageDataLoader
                 Structure_List(28) = Custom_Structure.AddCheckBox(ResourceStrings.Lookup(563712), 1, 1483, ResourceStrings.Lookup(599391))
 
                 Custom_Structure.Deactivate()
-                Structure_List(46) = Custom_Structure.AddButton(_ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
+                Structure_List(46) = Custom_Structure.AddButton2(_ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
 
                 Custom_Structure.Activate()
 
@@ -219,7 +219,7 @@ Module StageDataLoader
                 Structure_List(28) = Custom_Structure.AddCheckBox(ResourceStrings.Lookup(563712), 1, 1483, ResourceStrings.Lookup(599391))
 
                 Custom_Structure.Deactivate()
-                Structure_List(46) = Custom_Structure.AddButton(_ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
+                Structure_List(46) = Custom_Structure.AddButton2(_ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
                 Custom_Structure.Activate()
                 Structure_List(90) = Custom_Structure.AddDefaultCheckBox()
                 Structure_List(300) = Custom_Structure.BuildHeading(ResourceStrings.Lookup(563854))
@@ -406,7 +406,7 @@ Module StageDataLoader
                 Structure_List(28) = Custom_Structure.AddCheckBox(ResourceStrings.Lookup(563712), 1, 1483, ResourceStrings.Lookup(605755))
                 Custom_Structure.Deactivate()
                 ' The other cases put this combo box in slot 46. In this case it goes in slot 112.
-                Structure_List(112) = Custom_Structure.AddButton(_ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
+                Structure_List(112) = Custom_Structure.AddButton2(_ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
                 Custom_Structure.Activate()
                 LabelLayout.LoadEntryValues(Layouts.PageKinds.Footer, Structure_List, Custom_Structure)
                 Structure_List(90) = Custom_Structure.AddDefaultCheckBox()
@@ -490,7 +490,7 @@ Module StageDataLoader
                 Structure_List(47) = Custom_Structure.AddCheckBox(ResourceStrings.Lookup(563638), 1, 1450, Custom_Structure.Indent + 20)
                 Structure_List(28) = Custom_Structure.AddCheckBox(ResourceStrings.Lookup(563712), 1, 1483, ResourceStrings.Lookup(599391))
                 Custom_Structure.Deactivate()
-                Structure_List(46) = Custom_Structure.AddButton(_ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
+                Structure_List(46) = Custom_Structure.AddButton2(_ButtonType.ComboBox2, ResourceStrings.Lookup(599402), "", 0, 205)
                 Custom_Structure.Activate()
                 LabelLayout.LoadEntryValues(Layouts.PageKinds.Footer, Structure_List, Custom_Structure)
                 Structure_List(90) = Custom_Structure.AddDefaultCheckBox()
