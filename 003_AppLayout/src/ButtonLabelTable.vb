@@ -219,7 +219,7 @@ Partial Module ButtonLabelTable
                 state.PopState()
                 items(346) = state.BuildSubHeading(StringTable.Lookup(562087))
 
-                items(349) = state.AddButton(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(562128), StringTable.Lookup(562149) + state.NormalizeSelection(EntryScoreChoices(), ""), 60, 0, 115)
+                items(349) = state.AddButton(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(562128), StringTable.Lookup(562149) + state.NormalizeSelection(ButtonLayout.BuildPrimaryLabel(), ""), 60, 0, 115)
 
                 state.Deactivate()
 
@@ -242,7 +242,7 @@ Partial Module ButtonLabelTable
                 ' built only after the step back. Keep this line between the Add and the heading.
                 state.CurrentIndex -= 1
                 items(431) = state.BuildHeading(StringTable.Lookup(561164))
-                items(432) = state.AddButton(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(562128), StringTable.Lookup(562149) + state.NormalizeSelection(ExitScoreChoices(), ""), 60, 0, 115)
+                items(432) = state.AddButton(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(562128), StringTable.Lookup(562149) + state.NormalizeSelection(ButtonLayout.BuildSecondaryLabel(), ""), 60, 0, 115)
 
                 state.Deactivate()
 
@@ -505,7 +505,7 @@ Partial Module ButtonLabelTable
                 state.PopState()
                 items(346) = state.BuildSubHeading(StringTable.Lookup(562087))
 
-                items(349) = state.AddButton(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(562128), StringTable.Lookup(562149) + state.NormalizeSelection(EntryScoreChoices(), ""), 60, 0, 115)
+                items(349) = state.AddButton(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(562128), StringTable.Lookup(562149) + state.NormalizeSelection(ButtonLayout.BuildPrimaryLabel(), ""), 60, 0, 115)
 
                 state.Deactivate()
 
@@ -523,7 +523,7 @@ Partial Module ButtonLabelTable
                 state.Add(140, 235)
                 state.CurrentIndex -= 1
                 items(431) = state.BuildHeading(StringTable.Lookup(561164))
-                items(432) = state.AddButton(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(562128), StringTable.Lookup(562149) + state.NormalizeSelection(ExitScoreChoices(), ""), 60, 0, 115)
+                items(432) = state.AddButton(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(562128), StringTable.Lookup(562149) + state.NormalizeSelection(ButtonLayout.BuildSecondaryLabel(), ""), 60, 0, 115)
 
                 state.Deactivate()
 
@@ -757,7 +757,7 @@ Partial Module ButtonLabelTable
                 state.PopState()
                 items(346) = state.BuildSubHeading(StringTable.Lookup(562087))
 
-                items(349) = state.AddButton(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(562128), StringTable.Lookup(562149) + state.NormalizeSelection(EntryScoreChoices(), ""), 60, 0, 115)
+                items(349) = state.AddButton(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(562128), StringTable.Lookup(562149) + state.NormalizeSelection(ButtonLayout.BuildPrimaryLabel(), ""), 60, 0, 115)
 
                 state.Deactivate()
 
@@ -775,7 +775,7 @@ Partial Module ButtonLabelTable
                 state.Add(140, 235)
                 state.CurrentIndex -= 1
                 items(431) = state.BuildHeading(StringTable.Lookup(561164))
-                items(432) = state.AddButton(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(562128), StringTable.Lookup(562149) + state.NormalizeSelection(ExitScoreChoices(), ""), 60, 0, 115)
+                items(432) = state.AddButton(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(562128), StringTable.Lookup(562149) + state.NormalizeSelection(ButtonLayout.BuildSecondaryLabel(), ""), 60, 0, 115)
 
                 state.Deactivate()
 

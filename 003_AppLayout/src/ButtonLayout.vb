@@ -45,7 +45,7 @@ Partial Module ButtonLayout
 
 
     End Sub
-    Private Function BuildPrimaryLabel() As String
+    Friend Function BuildPrimaryLabel() As String
         Dim block1, block2, block3, block4, block5, block6, block7, block8, block9, block10, _
             block11, block12, block13, block14, block15, block16, block17, block18, block19 As String
         Dim numeratorLine, denominatorLine, functionLine, diffELine, incrementLine, refLine, titleNameLine, _
@@ -133,7 +133,7 @@ Partial Module ButtonLayout
 
         Return labelText
     End Function
-    Private Function BuildSecondaryLabel() As String
+    Friend Function BuildSecondaryLabel() As String
         Dim block1, block2, block3, block4, block5, block6, block7, block8, block9, block10, _
             block11, block12, block13, block14, block15, block16, block17, block18, block19 As String
         Dim part1, part2, part3, part4, part5, part6, part7, part8, part9, part10, _

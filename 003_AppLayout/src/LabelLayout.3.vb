@@ -93,6 +93,8 @@ Partial Module LabelLayout
                 ReportLayouts.BuildLayout(Pass, PanelName, n, Term1, Terms)
             Case 164, 165, 167
                 ResourceTableBuilder.BuildStringTable(Pass, PanelName, n, Term1, Terms)
+            Case 166
+                ReportBuilder3.BuildReport(Pass, PanelName, n, Term1, Terms)
             Case 175
                 PassDialogLayouts.FillDialogItems(Pass, PanelName, n, Term1, Terms)
             Case 181, 182, 183, 184, 185, 186, 187, 346

@@ -148,10 +148,10 @@ Module ReportBuilder6
                 m_eCBX.Activate()
                 m_eCBX.PopState()
                 c_Control(346) = m_eCBX.BuildSubHeading(ResourceStrings.Lookup(562087))
-                ' The choice text of slot 349 is resource 562149 followed by ButtonLabelTable's
+                ' The choice text of slot 349 is resource 562149 followed by ButtonLayout's
                 ' primary labels after NormalizeSelection. Slot 432 further down does the same
                 ' with the secondary labels.
-                c_Control(349) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(562128), ResourceStrings.Lookup(562149) & m_eCBX.NormalizeSelection(ButtonLabelTable.GetPrimaryLabels(), ""), 60, 0, 115)
+                c_Control(349) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(562128), ResourceStrings.Lookup(562149) & m_eCBX.NormalizeSelection(ButtonLayout.BuildPrimaryLabel(), ""), 60, 0, 115)
                 ' Only check box 330 is added between Deactivate and Activate. List 331 after it
                 ' is added once Activate has run.
                 m_eCBX.Deactivate()
@@ -172,7 +172,7 @@ Module ReportBuilder6
                 m_eCBX.CurrentIndex = m_eCBX.CurrentIndex - 1
                 ' Slot 431 reuses heading text 561164, the same text as slot 343.
                 c_Control(431) = m_eCBX.BuildHeading(ResourceStrings.Lookup(561164))
-                c_Control(432) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(562128), ResourceStrings.Lookup(562149) & m_eCBX.NormalizeSelection(ButtonLabelTable.GetSecondaryLabels(), ""), 60, 0, 115)
+                c_Control(432) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(562128), ResourceStrings.Lookup(562149) & m_eCBX.NormalizeSelection(ButtonLayout.BuildSecondaryLabel(), ""), 60, 0, 115)
                 ' Same bracketing as for check box 330. Only 433 is added between Deactivate and
                 ' Activate, and its last argument is 230 where 330 uses 240.
                 m_eCBX.Deactivate()
@@ -420,7 +420,7 @@ Module ReportBuilder6
                 m_eCBX.Activate()
                 m_eCBX.PopState()
                 c_Control(346) = m_eCBX.BuildSubHeading(ResourceStrings.Lookup(562087))
-                c_Control(349) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(562128), ResourceStrings.Lookup(562149) & m_eCBX.NormalizeSelection(ButtonLabelTable.GetPrimaryLabels(), ""), 60, 0, 115)
+                c_Control(349) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(562128), ResourceStrings.Lookup(562149) & m_eCBX.NormalizeSelection(ButtonLayout.BuildPrimaryLabel(), ""), 60, 0, 115)
                 m_eCBX.Deactivate()
                 sText = m_eCBX.NormalizeSelection(ResourceStrings.Lookup(562182), "")
                 c_Control(330) = m_eCBX.AddCheckBox(ResourceStrings.Lookup(562362), 1, 256, sText, 240)
@@ -431,7 +431,7 @@ Module ReportBuilder6
                 m_eCBX.Add(140, 235)
                 m_eCBX.CurrentIndex = m_eCBX.CurrentIndex - 1
                 c_Control(431) = m_eCBX.BuildHeading(ResourceStrings.Lookup(561164))
-                c_Control(432) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(562128), ResourceStrings.Lookup(562149) & m_eCBX.NormalizeSelection(ButtonLabelTable.GetSecondaryLabels(), ""), 60, 0, 115)
+                c_Control(432) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(562128), ResourceStrings.Lookup(562149) & m_eCBX.NormalizeSelection(ButtonLayout.BuildSecondaryLabel(), ""), 60, 0, 115)
                 m_eCBX.Deactivate()
                 sText = m_eCBX.NormalizeSelection(ResourceStrings.Lookup(562651), "")
                 c_Control(433) = m_eCBX.AddCheckBox(ResourceStrings.Lookup(562362), 1, 256, sText, 230)
@@ -666,7 +666,7 @@ Module ReportBuilder6
                 m_eCBX.Activate()
                 m_eCBX.PopState()
                 c_Control(346) = m_eCBX.BuildSubHeading(ResourceStrings.Lookup(562087))
-                c_Control(349) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(562128), ResourceStrings.Lookup(562149) & m_eCBX.NormalizeSelection(ButtonLabelTable.GetPrimaryLabels(), ""), 60, 0, 115)
+                c_Control(349) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(562128), ResourceStrings.Lookup(562149) & m_eCBX.NormalizeSelection(ButtonLayout.BuildPrimaryLabel(), ""), 60, 0, 115)
                 m_eCBX.Deactivate()
                 sText = m_eCBX.NormalizeSelection(ResourceStrings.Lookup(562182), "")
                 c_Control(330) = m_eCBX.AddCheckBox(ResourceStrings.Lookup(562362), 1, 256, sText, 240)
@@ -677,7 +677,7 @@ Module ReportBuilder6
                 m_eCBX.Add(140, 235)
                 m_eCBX.CurrentIndex = m_eCBX.CurrentIndex - 1
                 c_Control(431) = m_eCBX.BuildHeading(ResourceStrings.Lookup(561164))
-                c_Control(432) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(562128), ResourceStrings.Lookup(562149) & m_eCBX.NormalizeSelection(ButtonLabelTable.GetSecondaryLabels(), ""), 60, 0, 115)
+                c_Control(432) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(562128), ResourceStrings.Lookup(562149) & m_eCBX.NormalizeSelection(ButtonLayout.BuildSecondaryLabel(), ""), 60, 0, 115)
                 m_eCBX.Deactivate()
                 sText = m_eCBX.NormalizeSelection(ResourceStrings.Lookup(562651), "")
                 c_Control(433) = m_eCBX.AddCheckBox(ResourceStrings.Lookup(562362), 1, 256, sText, 230)

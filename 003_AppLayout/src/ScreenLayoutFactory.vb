@@ -337,9 +337,9 @@ Module ScreenLayoutFactory
                 U_Name_Array(346) = U_S.BuildSubHeading(StringTable.Lookup(562087))
 
                 ' This part is for the first analysis. The second, starting at heading 431, has
-                ' the same caption and prefix but uses AnalysisName2, index 432, and width 230
+                ' the same caption and prefix but uses the secondary labels, index 432, and width 230
                 ' instead of 240 for its check box. Both pass 60, 0, 115.
-                U_Name_Array(349) = U_S.AddButton(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(562128), StringTable.Lookup(562149) + U_S.NormalizeSelection(ButtonLabelTable.AnalysisName1(), ""), 60, 0, 115)
+                U_Name_Array(349) = U_S.AddButton(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(562128), StringTable.Lookup(562149) + U_S.NormalizeSelection(ButtonLayout.BuildPrimaryLabel(), ""), 60, 0, 115)
 
                 U_S.Deactivate()
 
@@ -367,7 +367,7 @@ Module ScreenLayoutFactory
                 ' Uses the same heading lookup 561164 as heading 343.
                 U_Name_Array(431) = U_S.BuildHeading(StringTable.Lookup(561164))
 
-                U_Name_Array(432) = U_S.AddButton(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(562128), StringTable.Lookup(562149) + U_S.NormalizeSelection(ButtonLabelTable.AnalysisName2(), ""), 60, 0, 115)
+                U_Name_Array(432) = U_S.AddButton(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(562128), StringTable.Lookup(562149) + U_S.NormalizeSelection(ButtonLayout.BuildSecondaryLabel(), ""), 60, 0, 115)
 
                 U_S.Deactivate()
 
