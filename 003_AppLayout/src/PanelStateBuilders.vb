@@ -4,13 +4,13 @@ Partial Module LabelLayout
 
     ''' <summary>
     ''' The names under which the layout files call the control builders. Each name keeps the
-    ''' argument forms its callers use and appends the same control line as the builder it stands
-    ''' for: (type, packed values, packed text[, width][, top, left]) is AddButton2; (type, caption,
-    ''' value, list, tag[, width | list text, width, top, left]) with a text value is AddComboBox and
-    ''' with a number value AddButton; (range, caption, value, list, tag ...) is AddRange and (range,
-    ''' packed values, packed text) AddMultiValue; (type, caption, value, tag, width, top, left) is
-    ''' AddTextInput; (caption, value, list, tag ...) is AddPowerComboBox; a caption alone is a
-    ''' heading.
+    ''' argument forms its callers use and returns the control line of the builder it stands for:
+    ''' (type, packed values, packed text[, width][, top, left]) is AddButton2; (type, caption,
+    ''' value, list, tag[, width | list text, width, top, left]) with a text value is AddComboBox
+    ''' and with a number value AddButton; (range, caption, value, list, tag ...) is AddRange and
+    ''' (range, packed values, packed text) AddMultiValue; (type, caption, value, tag, width, top,
+    ''' left) is AddTextInput; (caption, value, list, tag ...) is AddPowerComboBox; a caption alone
+    ''' is a heading.
     ''' </summary>
     Partial Public Structure PanelState
 
