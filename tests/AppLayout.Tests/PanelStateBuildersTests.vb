@@ -37,4 +37,17 @@ Public Class PanelStateBuildersTests
         Assert.Equal("caption", line(11))
         Assert.Equal("a", line(12))
     End Sub
+
+    <Fact>
+    Public Sub RangeInputLineCarriesItsRangeTypeForTheTaggedReps()
+        Dim panel As LabelLayout.PanelState
+        panel.Add(140, 150)
+        Dim line() As String = Fields(panel.AddRangeInput(PASS_15.Enums._RangeType.Alpha, "alpha", "0.05", 311, 1029))
+        Assert.Equal(CInt(PASS_15.Enums._ButtonType.ComboMultVal_80).ToString(), line(2))
+        Assert.Equal("1029", line(8))
+        Assert.Equal("0.05", line(9))
+        Assert.Equal("311", line(10))
+        Assert.Equal("alpha", line(11))
+        Assert.Equal(CInt(PASS_15.Enums._RangeType.Alpha).ToString(), line(13))
+    End Sub
 End Class
