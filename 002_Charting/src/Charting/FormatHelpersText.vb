@@ -45,6 +45,11 @@ Partial Module FormatHelpers
         Return text.Replace(find, If(replacement, ""))
     End Function
 
+    ''' <summary>The four-argument form fills a template field, as ReplaceField.</summary>
+    Public Function ReplaceText(ByVal text As String, ByVal placeholder As String, ByVal value As String, ByVal suffix As String) As String
+        Return ReplaceField(text, placeholder, value, suffix)
+    End Function
+
     Public Function FU_ReplaceCharInStr2(ByVal text As String, ByVal find As String, ByVal replacement As String) As String
         Return ReplaceText(text, find, replacement)
     End Function
@@ -131,6 +136,14 @@ Partial Module FormatHelpers
     End Sub
 
     Public Sub CleanText(ByRef text As String, ByVal part As String)
+        RemoveText(text, part)
+    End Sub
+
+    Public Sub CheckSet(ByRef text As String, ByVal part As String)
+        RemoveText(text, part)
+    End Sub
+
+    Public Sub AssignStringCode(ByRef text As String, ByVal part As String)
         RemoveText(text, part)
     End Sub
 
@@ -367,6 +380,24 @@ Partial Module FormatHelpers
     Public Sub Scientific(ByVal lowerCaseE As Boolean, ByVal spaceBefore As Boolean, ByRef format As String)
         format = format & If(spaceBefore, " ", "") & If(lowerCaseE, "e+00", "E+00")
     End Sub
+
+    ''' <summary>
+    ''' The format a setting names for a kind of result; an empty setting gives the general format
+    ''' FormatNumber knows, at Double precision when isDouble, else at Single precision.
+    ''' </summary>
+    Public Function GetNumberFormat(ByVal setting As Object, ByVal isDouble As Boolean) As String
+        Dim text As String = If(setting Is Nothing OrElse IsDBNull(setting), "", CStr(setting).Trim())
+        If text <> "" Then Return text
+        Return If(isDouble, StringTable2.GetText(2547), StringTable2.GetText(166492))
+    End Function
+
+    Public Function DecimalFormat(ByVal setting As Object, ByVal isDouble As Boolean) As String
+        Return GetNumberFormat(setting, isDouble)
+    End Function
+
+    Public Function FormatString(ByVal setting As Object, ByVal isDouble As Boolean) As String
+        Return GetNumberFormat(setting, isDouble)
+    End Function
 
 #End Region
 
