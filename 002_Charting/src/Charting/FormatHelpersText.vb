@@ -316,6 +316,15 @@ Partial Module FormatHelpers
         text = QuoteText(text, singleQuotes)
     End Sub
 
+    ''' <summary>The names of variables varNumbers(1) to varNumbers(count), separated by ", ".</summary>
+    Public Function JoinVariableNames(ByVal count As Integer, ByVal varNumbers() As Integer) As String
+        Dim names As New List(Of String)
+        For i As Integer = 1 To count
+            names.Add(ReportSettings.VariableNames(varNumbers(i)))
+        Next i
+        Return String.Join(", ", names)
+    End Function
+
 #End Region
 
 #Region "File names"
