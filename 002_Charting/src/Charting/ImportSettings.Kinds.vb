@@ -1,0 +1,82 @@
+Namespace Charting
+Partial Module ImportSettings
+
+    ''' <summary>How a filter condition compares a value.</summary>
+    Enum LogicRule
+        EqualTo = 0
+        NotEqualTo
+        LessThan
+        LessOrEqual
+        GreaterThan
+        GreaterOrEqual
+        [Equal]
+        NotEqual
+        [And]
+        [Or]
+        SimpleNumbers
+    End Enum
+
+    ''' <summary>How the conditions of a filter are joined and whether they include or exclude.</summary>
+    Enum CombineType
+        None = 0
+        [And]
+        [Or]
+        [Not]
+        AndCombine
+        OrCombine
+        AndType
+        OrType
+        Blank
+        Inclusive
+        InExclusive
+    End Enum
+
+    ''' <summary>The kind of a filter condition.</summary>
+    Enum ConditionKind
+        None2 = 0
+        Compare
+        [Equal]
+        NotEqual
+        List
+        Range
+    End Enum
+
+    ''' <summary>The display format of the values of a variable selection.</summary>
+    Enum ValueFormat
+        General = 0
+    End Enum
+
+    ''' <summary>
+    ''' A list of value labels: NumValueLabels values with their labels, under a name.
+    ''' </summary>
+    <Serializable()> _
+    Public Structure ValueLabelListType
+        Implements ICloneable
+        Public Name As String
+        Public NumValueLabels As Integer
+        Public Values() As Object
+        Public Labels() As String
+
+        Friend Function Clone() As Object Implements ICloneable.Clone
+            Dim Copy As ValueLabelListType = Me
+            If Values IsNot Nothing Then Copy.Values = DirectCast(Values.Clone(), Object())
+            If Labels IsNot Nothing Then Copy.Labels = DirectCast(Labels.Clone(), String())
+            Return Copy
+        End Function
+    End Structure
+
+    ''' <summary>The header of a data file: its version, title and note.</summary>
+    <Serializable()> _
+    Public Structure ImportHeader
+        Implements ICloneable
+        Public FileVersion As Double
+        Public Title As String
+        Public Note As String
+
+        Friend Function Clone() As Object Implements ICloneable.Clone
+            Return DirectCast(MemberwiseClone(), ImportHeader)
+        End Function
+    End Structure
+
+End Module
+End Namespace
