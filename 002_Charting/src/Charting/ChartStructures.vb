@@ -547,5 +547,119 @@ Partial Module ChartStructures
 #End Region
 
 
+    ''' <summary>
+    ''' An extra reference line of a chart: whether it is drawn, its direction, its value and its
+    ''' line format.
+    ''' </summary>
+    <Serializable()> _
+    Public Structure ExtraLineStructure
+        Implements ICloneable
+        Public Active As Integer
+        Public LineDirection As Integer
+        Public Value As Double
+        Public Line As LineStructure
+
+        Friend Function Clone() As Object Implements ICloneable.Clone
+            Dim Copy As ExtraLineStructure = Me
+            Copy.Line = DirectCast(Line.Clone(), LineStructure)
+            Return Copy
+        End Function
+    End Structure
+
+    ''' <summary>
+    ''' The shape of a plot symbol: its shape code or, for a text symbol, its font, text and
+    ''' character set.
+    ''' </summary>
+    <Serializable()> _
+    Public Structure ShapeStructure
+        Implements ICloneable
+        Public Value As Integer
+        Public FontName As String
+        Public Text As String
+        Public ShapeType As Integer
+        Public CharacterSet As Integer
+        Public CodePage As Integer
+        Public Alphabet As Integer
+
+        Friend Function Clone() As Object Implements ICloneable.Clone
+            ' Values and immutable strings only, so the memberwise copy is complete.
+            Return DirectCast(MemberwiseClone(), ShapeStructure)
+        End Function
+    End Structure
+
+    ''' <summary>
+    ''' An extra symbol placed at a data location; it is drawn when both Active and Valid are set.
+    ''' </summary>
+    <Serializable()> _
+    Public Structure SymbolRefStructure
+        Implements ICloneable
+        Public Active As Integer
+        Public Valid As Integer
+        Public LocationX As Double
+        Public LocationY As Double
+
+        Friend Function Clone() As Object Implements ICloneable.Clone
+            Return DirectCast(MemberwiseClone(), SymbolRefStructure)
+        End Function
+    End Structure
+
+    ''' <summary>
+    ''' The label of a reference value and whether its label, font and layout are custom.
+    ''' </summary>
+    <Serializable()> _
+    Public Structure RefValCustomGroupStructure
+        Implements ICloneable
+        Public CustomLabel As BRAVATRO.Enums._YesNo
+        Public CustomFont As BRAVATRO.Enums._YesNo
+        Public CustomLayout As BRAVATRO.Enums._YesNo
+        Public RefValTxt As TextLineStructure
+
+        Friend Function Clone() As Object Implements ICloneable.Clone
+            Dim Copy As RefValCustomGroupStructure = Me
+            Copy.RefValTxt = DirectCast(RefValTxt.Clone(), TextLineStructure)
+            Return Copy
+        End Function
+    End Structure
+
+    ''' <summary>
+    ''' How a line is drawn: its arrows at both ends, its dash pattern and its width.
+    ''' </summary>
+    <Serializable()> _
+    Public Structure LineStyleStructure
+        Implements ICloneable
+        Public BeginArrow As Integer
+        Public EndArrow As Integer
+        Public Pattern As PatternStructure
+        Public Width As Integer
+
+        Friend Function Clone() As Object Implements ICloneable.Clone
+            Dim Copy As LineStyleStructure = Me
+            Copy.Pattern = DirectCast(Pattern.Clone(), PatternStructure)
+            Return Copy
+        End Function
+    End Structure
+
+    ''' <summary>
+    ''' One point of a line plot: its coordinates, its lower and upper limits, its censor code and
+    ''' label, and which of them fall inside the plot.
+    ''' </summary>
+    <Serializable()> _
+    Public Structure LinePlotPointType
+        Implements ICloneable
+        Public X As Double
+        Public Y As Double
+        Public Lower As Double
+        Public Upper As Double
+        Public Censor As Double
+        Public Text As String
+        Public XYInBounds As Boolean
+        Public LowerInBounds As Boolean
+        Public UpperInBounds As Boolean
+
+        Friend Function Clone() As Object Implements ICloneable.Clone
+            Return DirectCast(MemberwiseClone(), LinePlotPointType)
+        End Function
+    End Structure
+
 End Module
 End Namespace
