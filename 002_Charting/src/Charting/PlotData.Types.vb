@@ -148,6 +148,34 @@ Partial Module PlotData
         Public VariableNum As Integer
         Public vCount As Integer
         Public Ylocation As Integer
+        Public BoxPlotShade As Integer
+        Public BoxPlotVertical As Integer
+        Public ci1LenN As Integer
+        Public ci1LenP As Integer
+        Public ci2LenN As Integer
+        Public ci2LenP As Integer
+        Public CommandRowStock As Integer
+        Public CovLen As String
+        Public Fmt As Integer
+        Public Graph As Integer
+        Public Group As Integer
+        Public Grp As Integer
+        Public Heading As String
+        Public ItemIndex As Integer
+        Public MCARows As Integer
+        Public MnMxRows As Integer
+        Public MnMxRowsB As Integer
+        Public nCaVariables As Integer
+        Public NowString As String
+        Public Qtls As String
+        Public RepeatRows As Integer
+        Public SplitVar As String
+        Public Stats As Integer
+        Public sVar_Flag As String
+        Public TextType As Integer
+        Public ValLabel As String
+        Public VarNo As Integer
+        Public VarRow As Integer
 
         Public PlotSubType As Integer
         Public ShowAlpha As Integer

@@ -128,64 +128,64 @@ Partial Friend NotInheritable Class ReportBuilder3
 	Private Sub BuildFactorLabels()
 
 		ReportSettings.LayoutSettings.CurrentCount = 0
-		Header.Ptt.Title = Messages(1)
-		Header.Ptt.Line1a = ColumnLabelPrefix & StringTable2.GetText(819676)
+		Header.PageTitle.Title = Messages(1)
+		Header.PageTitle.Line1a = ColumnLabelPrefix & StringTable2.GetText(819676)
 		' Up to five factors are listed with separators; more are shortened to the first and last
 		' joined by a range text.
 		If OffsetRow <= 5 Then
 			For ColumnIndex2 = 1 To OffsetRow
 				_htmlHeader = StorageHelper.GetVariableDisplayName(Factors(ColumnIndex2), FactorSeed, 0)
-				Header.Ptt.Line1b = Header.Ptt.Line1b & _htmlHeader
+				Header.PageTitle.Line1b = Header.PageTitle.Line1b & _htmlHeader
 				If ColumnIndex2 < OffsetRow Then
-					Header.Ptt.Line1b = Header.Ptt.Line1b & StringTable2.GetText(280137)
+					Header.PageTitle.Line1b = Header.PageTitle.Line1b & StringTable2.GetText(280137)
 				End If
 			Next
 			_htmlHeader = ""
 		Else
 			_htmlFooter = StorageHelper.GetVariableDisplayName(Factors(1), FactorSeed, 0)
 			_reportTitle = StorageHelper.GetVariableDisplayName(Factors(OffsetRow), FactorSeed, 0)
-			Header.Ptt.Line1b = _htmlFooter & StringTable2.GetText(819697) & _reportTitle
+			Header.PageTitle.Line1b = _htmlFooter & StringTable2.GetText(819697) & _reportTitle
 			_htmlFooter = ""
 			_reportTitle = ""
 		End If
 
-		Header.Ptt.Line2a = Label & StringTable2.GetText(819676)
+		Header.PageTitle.Line2a = Label & StringTable2.GetText(819676)
 		AppHelpers.Tick()
 		If SecondBlockSize <= 5 Then
 			' Factors run in three consecutive blocks: 1..OffsetRow, then SecondBlockSize more,
 			' then the rest up to PredictorCount.
 			For ColumnIndex2 = OffsetRow + 1 To OffsetRow + SecondBlockSize
 				_htmlHeader = StorageHelper.GetVariableDisplayName(Factors(ColumnIndex2), FactorSeed, 0)
-				Header.Ptt.Line2b = Header.Ptt.Line2b & _htmlHeader
+				Header.PageTitle.Line2b = Header.PageTitle.Line2b & _htmlHeader
 				If ColumnIndex2 < OffsetRow + SecondBlockSize Then
-					Header.Ptt.Line2b = Header.Ptt.Line2b & StringTable2.GetText(280137)
+					Header.PageTitle.Line2b = Header.PageTitle.Line2b & StringTable2.GetText(280137)
 				End If
 			Next
 			_htmlHeader = ""
 		Else
 			_htmlFooter = StorageHelper.GetVariableDisplayName(Factors(OffsetRow + 1), FactorSeed, 0)
 			_reportTitle = StorageHelper.GetVariableDisplayName(Factors(SecondBlockSize + OffsetRow), FactorSeed, 0)
-			Header.Ptt.Line2b = _htmlFooter & StringTable2.GetText(819697) & _reportTitle
+			Header.PageTitle.Line2b = _htmlFooter & StringTable2.GetText(819697) & _reportTitle
 			_htmlFooter = ""
 			_reportTitle = ""
 		End If
 
 		AppHelpers.Tick()
 		If MaxBlock > 0 Then
-			Header.Ptt.Line3a = StringTable2.GetText(819706)
+			Header.PageTitle.Line3a = StringTable2.GetText(819706)
 			If MaxBlock <= 5 Then
 				For ColumnIndex2 = SecondBlockSize + OffsetRow + 1 To PredictorCount
 					_htmlHeader = StorageHelper.GetVariableDisplayName(Factors(ColumnIndex2), FactorSeed, 0)
-					Header.Ptt.Line3b = Header.Ptt.Line3b & _htmlHeader
+					Header.PageTitle.Line3b = Header.PageTitle.Line3b & _htmlHeader
 					If ColumnIndex2 < PredictorCount Then
-						Header.Ptt.Line3b = Header.Ptt.Line3b & StringTable2.GetText(280137)
+						Header.PageTitle.Line3b = Header.PageTitle.Line3b & StringTable2.GetText(280137)
 					End If
 				Next
 				_htmlHeader = ""
 			Else
 				_htmlFooter = StorageHelper.GetVariableDisplayName(Factors(SecondBlockSize + OffsetRow + 1), FactorSeed, 0)
 				_reportTitle = StorageHelper.GetVariableDisplayName(Factors(PredictorCount), FactorSeed, 0)
-				Header.Ptt.Line3b = _htmlFooter & StringTable2.GetText(50052) & Messages(24) & StringTable2.GetText(50052) & _reportTitle
+				Header.PageTitle.Line3b = _htmlFooter & StringTable2.GetText(50052) & Messages(24) & StringTable2.GetText(50052) & _reportTitle
 				_htmlFooter = ""
 				_reportTitle = ""
 			End If
