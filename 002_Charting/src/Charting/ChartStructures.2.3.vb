@@ -46,6 +46,116 @@ Partial Module ChartStructures
 		End Function
 
 		''' <summary>
+		''' Reads the fields in the order Serialize writes them: Version, BrushType, GradientType,
+		''' Angle, Center, SolidColor and the gradient's own string last. A string with fewer fields
+		''' gives a solid white fill. Parse, ParseText, LoadFromString, assignFromInputString,
+		''' Char2Object and SetValues with a string are the same reading.
+		''' </summary>
+		Friend Sub Deserialize(ByVal d As String)
+			Dim e() As String
+			Dim f As Integer, g As Integer
+
+			ReDim e(0)
+			e(0) = ""
+			f = LineParser.ParseFields(d, ReportSettings.FillDelimiter, e)
+			If f <= 7 Then
+				Initialize(Color.White)
+				Exit Sub
+			End If
+
+			g = 0
+			g = g + 1 : Version = CInt(ColorConversion.ToDouble2(e(g)))
+			g = g + 1 : BrushType = CInt(ColorConversion.ToDouble2(e(g)))
+			g = g + 1 : GradientType = CInt(ColorConversion.ToDouble2(e(g)))
+			g = g + 1 : Angle = CSng(ColorConversion.ToDouble2(e(g)))
+			g = g + 1 : Center.X = CSng(ColorConversion.ToDouble2(e(g)))
+			g = g + 1 : Center.Y = CSng(ColorConversion.ToDouble2(e(g)))
+			g = g + 1 : SolidColor = Color.FromArgb(CInt(ColorConversion.ToDouble2(e(g))))
+			g = g + 1 : Gradient.Deserialize(e(g))
+			Initialized = True
+		End Sub
+
+		Friend Sub Parse(ByVal d As String)
+			Deserialize(d)
+		End Sub
+
+		Friend Sub ParseText(ByVal d As String)
+			Deserialize(d)
+		End Sub
+
+		Friend Sub LoadFromString(ByVal d As String)
+			Deserialize(d)
+		End Sub
+
+		Friend Sub assignFromInputString(ByVal d As String)
+			Deserialize(d)
+		End Sub
+
+		Friend Sub Char2Object(ByVal d As String)
+			Deserialize(d)
+		End Sub
+
+		Friend Sub SetValues(ByVal d As String)
+			Deserialize(d)
+		End Sub
+
+		''' <summary>
+		''' A solid fill of color c (BrushType 1), with a black-to-white gradient ready for a
+		''' change to a gradient fill. Init, Reset, Make, Defaults, Pref, Set_Fill, BasedOn,
+		''' DefineBrush, Erase_FillStructure and SetValues with a color are the same setting.
+		''' </summary>
+		Friend Sub Initialize(ByVal c As Color)
+			Version = 0
+			BrushType = 1
+			GradientType = 0
+			Angle = 0
+			Center = New PointF(0, 0)
+			SolidColor = c
+			Gradient.Initialize(Color.Black, Color.White)
+			Initialized = True
+		End Sub
+
+		Friend Sub Init(ByVal c As Color)
+			Initialize(c)
+		End Sub
+
+		Friend Sub Reset(ByVal c As Color)
+			Initialize(c)
+		End Sub
+
+		Friend Sub Make(ByVal c As Color)
+			Initialize(c)
+		End Sub
+
+		Friend Sub Defaults(ByVal c As Color)
+			Initialize(c)
+		End Sub
+
+		Friend Sub Pref(ByVal c As Color)
+			Initialize(c)
+		End Sub
+
+		Friend Sub Set_Fill(ByVal c As Color)
+			Initialize(c)
+		End Sub
+
+		Friend Sub BasedOn(ByVal c As Color)
+			Initialize(c)
+		End Sub
+
+		Friend Sub DefineBrush(ByVal c As Color)
+			Initialize(c)
+		End Sub
+
+		Friend Sub Erase_FillStructure(ByVal c As Color)
+			Initialize(c)
+		End Sub
+
+		Friend Sub SetValues(ByVal c As Color)
+			Initialize(c)
+		End Sub
+
+		''' <summary>
 		''' Gradient and the X and Y arrays hold references, so they are copied rather than assigned
 		''' to keep the clone apart from the original.
 		''' </summary>

@@ -251,6 +251,20 @@ Partial Module ChartStructures
 			Position(4) = 1.0
 		End Sub
 
+		''' <summary>
+		''' A two-stop gradient from d at position 0 to e at position 1.
+		''' </summary>
+		Friend Sub Initialize(ByVal d As System.Drawing.Color, ByVal e As System.Drawing.Color)
+			Version = 0
+			N = 2
+			ReDim Color(N)
+			Color(1) = d
+			Color(2) = e
+			ReDim Position(N)
+			Position(1) = 0.0
+			Position(2) = 1.0
+		End Sub
+
 		Friend Sub Initialize(ByVal d As System.Drawing.Color, ByVal e As System.Drawing.Color, ByVal g As System.Drawing.Color, ByVal i As System.Drawing.Color)
 			Version = 0
 			N = 4
