@@ -385,6 +385,79 @@ Partial Module ChartStructures
         End Sub
 
         ''' <summary>
+        ''' Writes Version, Active, AddToStart and AddToEnd in the order Deserialize reads them.
+        ''' Object2Char and assignOutputString give the same string.
+        ''' </summary>
+        Friend Function Serialize() As String
+            Dim Sep As String = ListSeparator
+            Return Version.ToString & Sep & Active.ToString & Sep & AddToStart.ToString & Sep & AddToEnd.ToString
+        End Function
+
+        Friend Function Object2Char() As String
+            Return Serialize()
+        End Function
+
+        Friend Function assignOutputString() As String
+            Return Serialize()
+        End Function
+
+        ''' <summary>
+        ''' Version 0 with nothing added at either end; a is the Active flag. Init, Reset, Defaults,
+        ''' SetDefaults, DefineAddEnds, Make, BasedOn, SetValues, DefaultScatterRange and the two Erase
+        ''' names are the same setting.
+        ''' </summary>
+        Friend Sub Initialize(ByVal a As Integer)
+            Version = 0
+            Active = a
+            AddToStart = _False
+            AddToEnd = _False
+        End Sub
+
+        Friend Sub Init(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        Friend Sub Reset(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        Friend Sub Defaults(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        Friend Sub SetDefaults(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        Friend Sub DefineAddEnds(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        Friend Sub Make(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        Friend Sub BasedOn(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        Friend Sub SetValues(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        Friend Sub DefaultScatterRange(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        Friend Sub Erase_LineAddEndsType(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        Friend Sub Erase_FrameAddEndsType(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        ''' <summary>
         ''' Returns a boxed copy that callers cast back to LineAddEndsType. Structure fields go through their own
         ''' Clone and arrays are copied, so the copy shares nothing with the original.
         ''' </summary>
