@@ -114,6 +114,88 @@ Partial Module ChartStructures
             Next i
         End Sub
 
+        ''' <summary>
+        ''' The eight-argument setting under the names its callers use: Initialize, Init, Reset,
+        ''' Defaults and SetValues are InitGroups.
+        ''' </summary>
+        Friend Sub Initialize(ByVal type As Enums._ObjectNumType, ByVal _FormatSource As Enums._ObjectFormatSource, ByVal _DisplayOrientation As Integer, ByVal eType As Integer, ByVal eDArray As Integer, ByVal eLinearPattern As Integer, ByVal Thickness As Integer, ByVal color As Color)
+            InitGroups(type, _FormatSource, _DisplayOrientation, eType, eDArray, eLinearPattern, Thickness, color)
+        End Sub
+
+        Friend Sub Init(ByVal type As Enums._ObjectNumType, ByVal _FormatSource As Enums._ObjectFormatSource, ByVal _DisplayOrientation As Integer, ByVal eType As Integer, ByVal eDArray As Integer, ByVal eLinearPattern As Integer, ByVal Thickness As Integer, ByVal color As Color)
+            InitGroups(type, _FormatSource, _DisplayOrientation, eType, eDArray, eLinearPattern, Thickness, color)
+        End Sub
+
+        Friend Sub Reset(ByVal type As Enums._ObjectNumType, ByVal _FormatSource As Enums._ObjectFormatSource, ByVal _DisplayOrientation As Integer, ByVal eType As Integer, ByVal eDArray As Integer, ByVal eLinearPattern As Integer, ByVal Thickness As Integer, ByVal color As Color)
+            InitGroups(type, _FormatSource, _DisplayOrientation, eType, eDArray, eLinearPattern, Thickness, color)
+        End Sub
+
+        Friend Sub Defaults(ByVal type As Enums._ObjectNumType, ByVal _FormatSource As Enums._ObjectFormatSource, ByVal _DisplayOrientation As Integer, ByVal eType As Integer, ByVal eDArray As Integer, ByVal eLinearPattern As Integer, ByVal Thickness As Integer, ByVal color As Color)
+            InitGroups(type, _FormatSource, _DisplayOrientation, eType, eDArray, eLinearPattern, Thickness, color)
+        End Sub
+
+        Friend Sub SetValues(ByVal type As Enums._ObjectNumType, ByVal _FormatSource As Enums._ObjectFormatSource, ByVal _DisplayOrientation As Integer, ByVal eType As Integer, ByVal eDArray As Integer, ByVal eLinearPattern As Integer, ByVal Thickness As Integer, ByVal color As Color)
+            InitGroups(type, _FormatSource, _DisplayOrientation, eType, eDArray, eLinearPattern, Thickness, color)
+        End Sub
+
+        ''' <summary>
+        ''' A line group drawn in one direction with one width and color: InitGroups with the
+        ''' direction as the display orientation, line type 0, no dash array and the plain pattern,
+        ''' the format taken from the single base line. The other names below are the same setting.
+        ''' </summary>
+        Friend Sub Initialize(ByVal type As Enums._ObjectNumType, ByVal direction As Enums._LineDirection, ByVal Thickness As Integer, ByVal color As Color)
+            InitGroups(type, Enums._ObjectFormatSource.SingleBase, direction, 0, 0, 1, Thickness, color)
+        End Sub
+
+        Friend Sub Init(ByVal type As Enums._ObjectNumType, ByVal direction As Enums._LineDirection, ByVal Thickness As Integer, ByVal color As Color)
+            Initialize(type, direction, Thickness, color)
+        End Sub
+
+        Friend Sub Reset(ByVal type As Enums._ObjectNumType, ByVal direction As Enums._LineDirection, ByVal Thickness As Integer, ByVal color As Color)
+            Initialize(type, direction, Thickness, color)
+        End Sub
+
+        Friend Sub Defaults(ByVal type As Enums._ObjectNumType, ByVal direction As Enums._LineDirection, ByVal Thickness As Integer, ByVal color As Color)
+            Initialize(type, direction, Thickness, color)
+        End Sub
+
+        Friend Sub SetValues(ByVal type As Enums._ObjectNumType, ByVal direction As Enums._LineDirection, ByVal Thickness As Integer, ByVal color As Color)
+            Initialize(type, direction, Thickness, color)
+        End Sub
+
+        Friend Sub DefineLine(ByVal type As Enums._ObjectNumType, ByVal direction As Enums._LineDirection, ByVal Thickness As Integer, ByVal color As Color)
+            Initialize(type, direction, Thickness, color)
+        End Sub
+
+        Friend Sub DefinePen(ByVal type As Enums._ObjectNumType, ByVal direction As Enums._LineDirection, ByVal Thickness As Integer, ByVal color As Color)
+            Initialize(type, direction, Thickness, color)
+        End Sub
+
+        Friend Sub MakeLine(ByVal type As Enums._ObjectNumType, ByVal direction As Enums._LineDirection, ByVal Thickness As Integer, ByVal color As Color)
+            Initialize(type, direction, Thickness, color)
+        End Sub
+
+        Friend Sub Make(ByVal type As Enums._ObjectNumType, ByVal direction As Enums._LineDirection, ByVal Thickness As Integer, ByVal color As Color)
+            Initialize(type, direction, Thickness, color)
+        End Sub
+
+        Friend Sub BasedOn(ByVal type As Enums._ObjectNumType, ByVal direction As Enums._LineDirection, ByVal Thickness As Integer, ByVal color As Color)
+            Initialize(type, direction, Thickness, color)
+        End Sub
+
+        Friend Sub Erase_LineStructure(ByVal type As Enums._ObjectNumType, ByVal direction As Enums._LineDirection, ByVal Thickness As Integer, ByVal color As Color)
+            Initialize(type, direction, Thickness, color)
+        End Sub
+
+        Friend Sub Erase_FrameStructure(ByVal type As Enums._ObjectNumType, ByVal direction As Enums._LineDirection, ByVal Thickness As Integer, ByVal color As Color)
+            Initialize(type, direction, Thickness, color)
+        End Sub
+
+        ''' <summary>Deserialize is the name some callers use for Parse.</summary>
+        Friend Sub Deserialize(ByVal s As String)
+            Parse(s)
+        End Sub
+
         Friend Sub Parse(ByVal s As String)
             Dim x(), ans As String
             Dim n, i As Integer

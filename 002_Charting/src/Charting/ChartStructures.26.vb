@@ -269,6 +269,67 @@ Partial Module ChartStructures
 			Return result
 		End Function
 
+		''' <summary>Serialize is the name most callers use for SerializeTickmark.</summary>
+		Friend Function Serialize() As String
+			Return SerializeTickmark()
+		End Function
+
+		''' <summary>
+		''' Version 0, not transparent, with a solid tick fill of color c. The five-argument form
+		''' takes the fill source from the axis, as ParseTickmark does for a short string. Init,
+		''' Reset, Defaults, DefineTick, Erase_TickStructure, Make and SetValues are the same setting.
+		''' </summary>
+		Friend Sub Initialize(ByVal a As Integer, ByVal source As BRAVATRO.Enums._ObjectFormatSource, ByVal w As Integer, ByVal l As Integer, ByVal p As Integer, ByVal c As Color)
+			Version = 0
+			Active = a
+			FillSource = source
+			TickFill.Initialize(c)
+			Width = w
+			Length = l
+			Position = p
+			Transparency = 0
+		End Sub
+
+		Friend Sub Initialize(ByVal a As Integer, ByVal w As Integer, ByVal l As Integer, ByVal p As Integer, ByVal c As Color)
+			Initialize(a, BRAVATRO.Enums._ObjectFormatSource.Axis, w, l, p, c)
+		End Sub
+
+		Friend Sub Init(ByVal a As Integer, ByVal source As BRAVATRO.Enums._ObjectFormatSource, ByVal w As Integer, ByVal l As Integer, ByVal p As Integer, ByVal c As Color)
+			Initialize(a, source, w, l, p, c)
+		End Sub
+
+		Friend Sub Init(ByVal a As Integer, ByVal w As Integer, ByVal l As Integer, ByVal p As Integer, ByVal c As Color)
+			Initialize(a, w, l, p, c)
+		End Sub
+
+		Friend Sub Reset(ByVal a As Integer, ByVal source As BRAVATRO.Enums._ObjectFormatSource, ByVal w As Integer, ByVal l As Integer, ByVal p As Integer, ByVal c As Color)
+			Initialize(a, source, w, l, p, c)
+		End Sub
+
+		Friend Sub Reset(ByVal a As Integer, ByVal w As Integer, ByVal l As Integer, ByVal p As Integer, ByVal c As Color)
+			Initialize(a, w, l, p, c)
+		End Sub
+
+		Friend Sub Defaults(ByVal a As Integer, ByVal w As Integer, ByVal l As Integer, ByVal p As Integer, ByVal c As Color)
+			Initialize(a, w, l, p, c)
+		End Sub
+
+		Friend Sub DefineTick(ByVal a As Integer, ByVal w As Integer, ByVal l As Integer, ByVal p As Integer, ByVal c As Color)
+			Initialize(a, w, l, p, c)
+		End Sub
+
+		Friend Sub Erase_TickStructure(ByVal a As Integer, ByVal w As Integer, ByVal l As Integer, ByVal p As Integer, ByVal c As Color)
+			Initialize(a, w, l, p, c)
+		End Sub
+
+		Friend Sub Make(ByVal a As Integer, ByVal w As Integer, ByVal l As Integer, ByVal p As Integer, ByVal c As Color)
+			Initialize(a, w, l, p, c)
+		End Sub
+
+		Friend Sub SetValues(ByVal a As Integer, ByVal w As Integer, ByVal l As Integer, ByVal p As Integer, ByVal c As Color)
+			Initialize(a, w, l, p, c)
+		End Sub
+
 	    ''' <summary>
 	    ''' Returns a boxed copy that callers cast back to TickmarkStructure. Structure fields go through their own
 	    ''' Clone and arrays are copied, so the copy shares nothing with the original.
