@@ -100,3 +100,22 @@ Public Class NumberEntryTests
         Assert.Equal("X", errorMsg)
     End Sub
 End Class
+
+Public Class PanelDependenceTests
+    <Fact>
+    Public Sub OptionsListTheItemsTheySwitchOn()
+        Dim A(3) As SharedTypes.PanelObjType
+        For i As Integer = 0 To 3
+            A(i).MParent = 5
+            ReDim A(i).Parent(A(i).MParent)
+        Next
+        Dim text As String = "2" & StringTable.Lookup(34324) & StringTable.Lookup(220665) & "3 x"
+        ParameterParser.StoreReps(text, 1, A)
+        Assert.Equal(2, A(1).NChild)
+        Assert.Equal(1, A(1).ChildIndex(2).NItem)
+        Assert.Equal(CShort(3), A(1).ChildIndex(2).Item(1).Index)
+        Assert.Equal(1, A(3).NParent)
+        Assert.Equal(CShort(1), A(3).Parent(1).Index)
+        Assert.Equal(2, A(3).Parent(1).Enabled)
+    End Sub
+End Class
