@@ -119,3 +119,19 @@ Public Class PanelDependenceTests
         Assert.Equal(2, A(3).Parent(1).Enabled)
     End Sub
 End Class
+
+Public Class CriticalBoundsTests
+    <Fact>
+    Public Sub TwoSidedTBoundsUseTheTQuantile()
+        Dim options As New SharedTypes.LargeOptionsType
+        options.TailType = 3
+        options.UseNormal = 0
+        options.EqualVariances = 1
+        Dim alpha As Double = 0.05, tailAlpha, df, critical, lower, upper As Double
+        Dim n1 As Double = 6, n2 As Double = 6, sd1 As Double = 1, sd2 As Double = 1, se As Double = 2
+        HypothesisMath.ComputeCriticalBounds(alpha, tailAlpha, n1, n2, df, critical, lower, upper, sd1, sd2, se, options)
+        Assert.Equal(10.0, df)
+        Assert.Equal(-2.228 * 2, lower, 2)
+        Assert.Equal(2.228 * 2, upper, 2)
+    End Sub
+End Class
