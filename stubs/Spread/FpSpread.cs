@@ -18,7 +18,6 @@ namespace FarPoint.Win.Spread
         internal SheetViewCollection(FpSpread owner) { this.owner = owner; }
         protected override void InsertItem(int index, SheetView item) { item.owner = owner; base.InsertItem(index, item); owner.Invalidate(); }
         public void AddRange(SheetView[] sheets) { foreach (var s in sheets) Add(s); }
-        public int Count2 => Count;
     }
 
     /// <summary>A view of a grid as actions and event handlers see it.</summary>
@@ -62,7 +61,6 @@ namespace FarPoint.Win.Spread
             editor.KeyDown += EditorKeyDown;
             Controls.Add(editor);
         }
-        public FpSpread(LegacyBehaviors behaviors) : this() { }
 
         public void BeginInit() { }
         public void EndInit() { }
@@ -73,19 +71,15 @@ namespace FarPoint.Win.Spread
             get => Sheets.Count == 0 ? null : Sheets[Math.Min(activeSheetIndex, Sheets.Count - 1)];
             set { int i = Sheets.IndexOf(value); if (i < 0 && value != null) { Sheets.Add(value); i = Sheets.Count - 1; } if (i >= 0) ActiveSheetIndex = i; }
         }
-        public int ActiveSheetIndex { get => activeSheetIndex; set { activeSheetIndex = value; TopRow = LeftColumn = 0; Invalidate(); ActiveSheetChanged?.Invoke(this, EventArgs.Empty); } }
+        int ActiveSheetIndex { get => activeSheetIndex; set { activeSheetIndex = value; TopRow = LeftColumn = 0; Invalidate(); } }
         public UndoManager UndoManager { get; }
         public bool AllowUndo { get; set; } = true;
         public bool AllowUserZoom { get; set; } = true;
         public bool AllowDragDrop { get; set; }
         public bool AllowDragFill { get; set; }
         public bool AllowCellOverflow { get; set; }
-        public bool AllowColumnMove { get; set; }
         public bool AutoClipboard { get; set; } = true;
-        public bool EditModePermanent { get; set; }
         public bool EditModeReplace { get; set; }
-        public bool MoveActiveOnFocus { get; set; } = true;
-        public bool RetainSelectionBlock { get; set; } = true;
         public BorderStyle BorderStyle { get; set; } = BorderStyle.Fixed3D;
         public ClipboardOptions ClipboardOptions { get; set; }
         public SplitBoxPolicy ColumnSplitBoxPolicy { get; set; }
@@ -96,9 +90,6 @@ namespace FarPoint.Win.Spread
         public ScrollTipPolicy ScrollTipPolicy { get; set; }
         public object FocusRenderer { get; set; }
         public object InterfaceRenderer { get; set; }
-        public object VerticalScrollBar { get; set; }
-        public object HorizontalScrollBar { get; set; }
-        public object TextTipPolicy { get; set; }
         public object Skin { get; set; }
 
         float zoom => ActiveSheet?.ZoomFactor ?? 1f;
@@ -116,7 +107,7 @@ namespace FarPoint.Win.Spread
         public SelectionBlockOptions SelectionBlockOptions { get => ActiveSheet?.SelectionBlockOptions ?? SelectionBlockOptions.Cells; set { foreach (var s in Sheets) s.SelectionBlockOptions = value; } }
         readonly Dictionary<CursorType, Cursor> cursors = new Dictionary<CursorType, Cursor>();
         public void SetCursor(CursorType type, Cursor cursor) { cursors[type] = cursor; if (type == CursorType.Normal) Cursor = cursor ?? Cursors.Default; }
-        public Cursor GetCursor(CursorType type) => cursors.TryGetValue(type, out var c) ? c : Cursors.Default;
+        Cursor GetCursor(CursorType type) => cursors.TryGetValue(type, out var c) ? c : Cursors.Default;
         /// <summary>Prints the sheet (as its PrintInfo says) on the default printer.</summary>
         public void PrintSheet(SheetView sheet)
         {
@@ -140,18 +131,15 @@ namespace FarPoint.Win.Spread
         public void PrintSheet(int sheetIndex) => PrintSheet(Sheets[sheetIndex]);
 
         // ---- events the program handles
-        public event EventHandler ActiveSheetChanged;
         public event EventHandler<EnterCellEventArgs> EnterCell;
-        public event EventHandler<LeaveCellEventArgs> LeaveCell;
-        public event EventHandler<CellClickEventArgs> CellClick;
-        public event EventHandler<CellClickEventArgs> CellDoubleClick;
-        public event EventHandler<EditorNotifyEventArgs> EditChange;
-        public event EventHandler<EditorNotifyEventArgs> EditModeOn;
-        public event EventHandler<EditorNotifyEventArgs> EditModeOff;
-        public event EventHandler<ChangeEventArgs> Change;
-        public event EventHandler<SelectionChangedEventArgs> SelectionChanged;
         public event EventHandler<ColumnWidthChangedEventArgs> ColumnWidthChanged;
         public event EventHandler<ColumnWidthChangingEventArgs> ColumnWidthChanging;
+        public event EventHandler<ColumnViewportWidthChangedEventArgs> ColumnViewportWidthChanged;
+        public event EventHandler<ScrollTipFetchEventArgs> ScrollTipFetch;
+        /// <summary>A button or check-box cell was clicked.</summary>
+        public event EventHandler<EditorNotifyEventArgs> ButtonClicked;
+        /// <summary>An item was picked in a combo-box cell.</summary>
+        public event EventHandler<EditorNotifyEventArgs> ComboSelChange;
 
         public Control EditingControl => editor;
         public bool EditMode
@@ -176,18 +164,15 @@ namespace FarPoint.Win.Spread
             int hw = HeaderW(s), hh = HeaderH(s); return new Rectangle(hw, hh, Math.Max(0, ClientSize.Width - hw), Math.Max(0, ClientSize.Height - hh));
         }
         /// <summary>The grid shows one viewport; extra viewports are counted but share it.</summary>
-        int extraColumnViewports, extraRowViewports;
-        public void AddViewport(int rowViewportIndex, int columnViewportIndex) { if (rowViewportIndex == -1) extraColumnViewports++; else extraRowViewports++; }
-        public void RemoveViewport(int rowViewportIndex, int columnViewportIndex) { if (rowViewportIndex == -1) extraColumnViewports = Math.Max(0, extraColumnViewports - 1); else extraRowViewports = Math.Max(0, extraRowViewports - 1); }
+        int extraColumnViewports;
+        public void AddViewport(int rowViewportIndex, int columnViewportIndex) { if (rowViewportIndex == -1) extraColumnViewports++; }
+        public void RemoveViewport(int rowViewportIndex, int columnViewportIndex) { if (rowViewportIndex == -1) extraColumnViewports = Math.Max(0, extraColumnViewports - 1); }
         readonly Dictionary<int, int> preferredWidths = new Dictionary<int, int>();
         public void SetViewportPreferredWidth(int columnViewportIndex, int width) => preferredWidths[columnViewportIndex] = width;
-        public int GetRowViewportCount() => 1 + extraRowViewports;
         public int GetColumnViewportCount() => 1 + extraColumnViewports;
         public int GetActiveRowViewportIndex() => 0;
         public int GetActiveColumnViewportIndex() => 0;
         public int GetViewportPreferredWidth(int columnViewportIndex) => preferredWidths.TryGetValue(columnViewportIndex, out var w) ? w : Width;
-        public int GetViewportPreferredHeight(int rowViewportIndex) => Height;
-        public SpreadView GetRootWorkbook() => view;
         public void ShowActiveCell(VerticalPosition v, HorizontalPosition h)
         {
             var s = ActiveSheet; if (s == null) return;
@@ -218,26 +203,22 @@ namespace FarPoint.Win.Spread
             else if (column < LeftColumn) LeftColumn = column; else if (column >= LeftColumn + cols) LeftColumn = column - cols + 1;
             LeftColumn = Math.Max(0, LeftColumn); Invalidate();
         }
-        public void ShowCell(int rowViewportIndex, int columnViewportIndex, int row, int column, VerticalPosition v, HorizontalPosition h) { TopRow = Math.Max(0, row); LeftColumn = Math.Max(0, column); Invalidate(); }
 
         // ---- input and action maps
         readonly Dictionary<InputMapMode, InputMap> inputMaps = new Dictionary<InputMapMode, InputMap>();
         ActionMap actionMap = new ActionMap();
         public InputMap GetInputMap(InputMapMode mode) { if (!inputMaps.TryGetValue(mode, out var m)) inputMaps[mode] = m = new InputMap(); return m; }
-        public void SetInputMap(InputMapMode mode, InputMap map) => inputMaps[mode] = map;
         public ActionMap GetActionMap() => actionMap;
-        public void SetActionMap(ActionMap map) => actionMap = map ?? new ActionMap();
 
         // ---- clipboard (tab separated text, as other programs use it)
-        public void ClipboardCopy() => ClipboardCopy(ClipboardCopyOptions.All);
-        public void ClipboardCopy(ClipboardCopyOptions options) { var s = ActiveSheet; if (s != null) CopyBlock(s, SelectedBlock(s)); }
+        public void ClipboardCopy() { var s = ActiveSheet; if (s != null) CopyBlock(s, SelectedBlock(s)); }
         internal static void CopyBlock(SheetView s, CellRange r)
         {
             var sb = new System.Text.StringBuilder();
             for (int i = 0; i < r.RowCount; i++) { for (int j = 0; j < r.ColumnCount; j++) { if (j > 0) sb.Append('\t'); sb.Append(s.GetText(r.Row + i, r.Column + j)); } sb.Append("\r\n"); }
             try { if (sb.Length > 0) Clipboard.SetText(sb.ToString()); } catch (Exception) { }
         }
-        public void ClipboardCut() { ClipboardCopy(); var s = ActiveSheet; if (s == null) return; var r = SelectedBlock(s); s.ClearRange(r.Row, r.Column, r.RowCount, r.ColumnCount, true); }
+        internal void ClipboardCut() { ClipboardCopy(); var s = ActiveSheet; if (s == null) return; var r = SelectedBlock(s); s.ClearRange(r.Row, r.Column, r.RowCount, r.ColumnCount, true); }
         public void ClipboardPaste() => ClipboardPaste(ClipboardPasteOptions.All);
         public void ClipboardPaste(ClipboardPasteOptions options)
         {
@@ -313,10 +294,17 @@ namespace FarPoint.Win.Spread
                         int w = ColW(s, c); if (!s.GetColumnVisible(c)) continue;
                         var rc = new Rectangle(x, y, w, h); var cell = s.store.Get(r, c);
                         var back = cell?.BackColor ?? s.rowData.Get(r)?.BackColor ?? s.colData.Get(c)?.BackColor ?? s.DefaultStyle.BackColor;
-                        if (s.IsSelected(r, c)) back = ControlPaint.Dark(back, 0.05f);
+                        if (s.IsSelected(r, c) && !(r == s.ActiveRowIndex && c == s.ActiveColumnIndex)) back = Color.FromArgb((back.R + 2 * 200) / 3, (back.G + 2 * 220) / 3, (back.B + 2 * 245) / 3);
                         using (var b = new SolidBrush(back)) g.FillRectangle(b, rc);
                         g.DrawRectangle(grid, rc);
-                        var text = SheetView.FormatText(cell?.Value);
+                        var ct = s.CellTypeAt(r, c);
+                        if (ct is CellType.CheckBoxCellType)
+                        {
+                            var box = new Rectangle(x + 3, y + (h - 12) / 2, 12, 12);
+                            ControlPaint.DrawCheckBox(g, box, cell?.Value is bool on && on ? ButtonState.Checked : ButtonState.Normal);
+                        }
+                        else if (ct is CellType.ButtonCellType bt) { var bx = rc; bx.Inflate(-1, -1); ControlPaint.DrawButton(g, bx, ButtonState.Normal); }
+                        var text = ct is CellType.ButtonCellType btn ? btn.Text ?? "" : ct is CellType.CheckBoxCellType ? "" : ct != null ? ct.Format(cell?.Value) : SheetView.FormatText(cell?.Value);
                         if (text.Length > 0)
                         {
                             var al = cell?.HAlign ?? s.colData.Get(c)?.HAlign ?? CellHorizontalAlignment.General;
@@ -359,21 +347,54 @@ namespace FarPoint.Win.Spread
             base.OnMouseDown(e); Focus(); EndEdit(true);
             var s = ActiveSheet; if (s == null) return;
             var h = HitTest(e.X, e.Y);
+            if (h.Type == HitTestType.ColumnHeader && h.HeaderInfo.InColumnResize && e.Button == MouseButtons.Left) { resizing = h.HeaderInfo.ResizingColumn; resizeFrom = e.X; resizeWidth = s.GetColumnWidth(resizing); return; }
             if (h.Type == HitTestType.Viewport) MoveTo(h.ViewportInfo.Row, h.ViewportInfo.Column, (ModifierKeys & Keys.Shift) != 0);
+            if (h.Type == HitTestType.Viewport && e.Button == MouseButtons.Left && (ModifierKeys & Keys.Shift) == 0) ClickCellType(s, h.ViewportInfo.Row, h.ViewportInfo.Column);
             else if (h.Type == HitTestType.ColumnHeader && h.HeaderInfo.Column >= 0) { s.SetActiveCell(0, h.HeaderInfo.Column); s.AddSelection(-1, h.HeaderInfo.Column, -1, 1); OnSelectionChanged(s); }
             else if (h.Type == HitTestType.RowHeader && h.HeaderInfo.Row >= 0) { s.SetActiveCell(h.HeaderInfo.Row, 0); s.AddSelection(h.HeaderInfo.Row, -1, 1, -1); OnSelectionChanged(s); }
-            if (h.Type == HitTestType.Viewport || h.Type == HitTestType.ColumnHeader || h.Type == HitTestType.RowHeader)
-            {
-                int row = h.Type == HitTestType.Viewport ? h.ViewportInfo.Row : h.HeaderInfo?.Row ?? -1, col = h.Type == HitTestType.Viewport ? h.ViewportInfo.Column : h.HeaderInfo?.Column ?? -1;
-                var args = new CellClickEventArgs(view, row, col, e.X, e.Y, e.Button, h.Type == HitTestType.ColumnHeader, h.Type == HitTestType.RowHeader);
-                if (e.Clicks > 1) CellDoubleClick?.Invoke(this, args); else CellClick?.Invoke(this, args);
-                if (e.Clicks > 1 && h.Type == HitTestType.Viewport) StartEdit(null);
-            }
+            if (e.Clicks > 1 && h.Type == HitTestType.Viewport) StartEdit(null);
         }
+        // ---- column resizing by dragging a header edge
+        int resizing = -1, resizeFrom; float resizeWidth;
+        protected override void OnMouseMove(MouseEventArgs e)
+        {
+            base.OnMouseMove(e); var s = ActiveSheet; if (s == null) return;
+            if (resizing >= 0) { s.SetColumnWidth(resizing, Math.Max(4f, resizeWidth + (e.X - resizeFrom) / zoom)); return; }
+            var h = HitTest(e.X, e.Y); Cursor = h.Type == HitTestType.ColumnHeader && h.HeaderInfo.InColumnResize ? Cursors.VSplit : GetCursor(CursorType.Normal);
+        }
+        protected override void OnMouseUp(MouseEventArgs e)
+        {
+            base.OnMouseUp(e); var s = ActiveSheet; if (resizing < 0 || s == null) return;
+            int col = resizing; resizing = -1; float width = s.GetColumnWidth(col);
+            var list = new List<ColumnWidthChangeExtents> { new ColumnWidthChangeExtents(col, col) };
+            s.SetColumnWidth(col, resizeWidth);
+            var changing = new ColumnWidthChangingEventArgs(view, list, (int)width); ColumnWidthChanging?.Invoke(this, changing);
+            if (changing.Cancel) return;
+            var resize = new ColumnResizeUndoAction(s, col, 1, changing.Width);
+            if (AllowUndo) UndoManager.PerformUndoAction(resize); else resize.PerformUndoAction(view);
+            ColumnWidthChanged?.Invoke(this, new ColumnWidthChangedEventArgs(view, list));
+        }
+
+        /// <summary>A click on a check-box cell toggles it, on a button cell presses it; both raise ButtonClicked.</summary>
+        void ClickCellType(SheetView s, int row, int column)
+        {
+            var ct = s.CellTypeAt(row, column);
+            if (ct is CellType.CheckBoxCellType && !s.LockedAt(row, column))
+            {
+                bool on = !(s.GetValue(row, column) is bool b && b); s.SetValue(row, column, on);
+                ButtonClicked?.Invoke(this, new EditorNotifyEventArgs(view, new FpCheckBox { Checked = on }, row, column));
+            }
+            else if (ct is CellType.ButtonCellType) ButtonClicked?.Invoke(this, new EditorNotifyEventArgs(view, new FpButton(), row, column));
+        }
+
         protected override void OnMouseWheel(MouseEventArgs e)
         {
             base.OnMouseWheel(e);
-            if ((ModifierKeys & Keys.Control) != 0 && AllowUserZoom) ZoomFactor += e.Delta > 0 ? 0.1f : -0.1f;
+            if ((ModifierKeys & Keys.Control) != 0 && AllowUserZoom)
+            {
+                var zoomTo = new ZoomUndoAction(this, ZoomFactor + (e.Delta > 0 ? 0.1f : -0.1f));
+                if (AllowUndo) UndoManager.PerformUndoAction(zoomTo); else zoomTo.PerformUndoAction(view);
+            }
             else { TopRow = Math.Max(0, TopRow - Math.Sign(e.Delta) * 3); Invalidate(); }
         }
         protected override bool IsInputKey(Keys keyData) => true;
@@ -408,9 +429,26 @@ namespace FarPoint.Win.Spread
                 if (inputMaps.TryGetValue(mode, out var m))
                 {
                     var name = m.Get(key); if (name == null) continue;
-                    var a = actionMap.Get(name); if (a == null) return SpreadActions.None.Equals(name);
+                    var a = actionMap.Get(name); if (a == null) return RunBuiltIn(name);
                     a.PerformAction(view); return true;
                 }
+            return false;
+        }
+        /// <summary>The grid's own actions, by name; false for a name it does not know.</summary>
+        bool RunBuiltIn(object name)
+        {
+            var s = ActiveSheet; if (s == null) return false;
+            int r = s.ActiveRowIndex, c = s.ActiveColumnIndex;
+            int lastRow = Math.Max(0, s.NonEmptyRowCount - 1), lastCol = Math.Max(0, s.NonEmptyColumnCount - 1);
+            int lastColInRow = 0; for (int j = s.ColumnCount - 1; j >= 0; j--) if (s.GetValue(r, j) != null) { lastColInRow = j; break; }
+            if (SpreadActions.None.Equals(name)) return true;
+            if (SpreadActions.ClearCell.Equals(name)) { if (!s.LockedAt(r, c)) s.SetValue(r, c, null); return true; }
+            if (SpreadActions.MoveToNextRow.Equals(name)) { MoveTo(r + 1, c, false); return true; }
+            if (SpreadActions.MoveToPreviousRow.Equals(name)) { MoveTo(r - 1, c, false); return true; }
+            if (SpreadActions.MoveToLastCellWithData.Equals(name)) { MoveTo(lastRow, lastCol, false); return true; }
+            if (SpreadActions.ExtendToLastCellWithData.Equals(name)) { MoveTo(lastRow, lastCol, true); return true; }
+            if (SpreadActions.MoveToLastColumnWithData.Equals(name)) { MoveTo(r, lastColInRow, false); return true; }
+            if (SpreadActions.ExtendToLastColumnWithData.Equals(name)) { MoveTo(r, lastColInRow, true); return true; }
             return false;
         }
         void MoveTo(int row, int column, bool extend)
@@ -420,8 +458,6 @@ namespace FarPoint.Win.Spread
             if (extend) { s.ActiveRowIndex = row; s.ActiveColumnIndex = column; s.Models.Selection.ExtendSelection(row, column); }
             else
             {
-                var leave = new LeaveCellEventArgs(view, s.ActiveRowIndex, s.ActiveColumnIndex, row, column);
-                LeaveCell?.Invoke(this, leave); if (leave.Cancel) return;
                 s.SetActiveCell(row, column);
                 EnterCell?.Invoke(this, new EnterCellEventArgs(view, row, column));
             }
@@ -430,20 +466,39 @@ namespace FarPoint.Win.Spread
         }
         void OnSelectionChanged(SheetView s)
         {
-            var r = s.SelectionCount > 0 ? s.GetSelection(s.SelectionCount - 1) : new CellRange(s.ActiveRowIndex, s.ActiveColumnIndex, 1, 1);
-            SelectionChanged?.Invoke(this, new SelectionChangedEventArgs(view, r)); s.RaiseSelectionChanged(); Invalidate();
+            Invalidate();
         }
 
         // ---- editing: a text box over the active cell; on commit the text goes through the undo manager
         void StartEdit(string first)
         {
             var s = ActiveSheet; if (s == null || editor.Visible) return;
-            var cell = s.ActiveCell; if (cell == null || cell.Locked || s.OperationMode == OperationMode.ReadOnly) return;
+            var cell = s.ActiveCell; if (cell == null || s.LockedAt(s.ActiveRowIndex, s.ActiveColumnIndex) || s.OperationMode == OperationMode.ReadOnly) return;
             var rc = GetCellRectangle(0, 0, s.ActiveRowIndex, s.ActiveColumnIndex);
+            var ct = s.CellTypeAt(s.ActiveRowIndex, s.ActiveColumnIndex);
+            if (ct is CellType.CheckBoxCellType || ct is CellType.ButtonCellType) return;
+            if (ct is CellType.ComboBoxCellType combo) { ShowCombo(s, combo, rc); return; }
             editor.Bounds = rc; editor.Text = first ?? cell.Text; editor.Visible = true; editor.Focus();
             editor.SelectionStart = editor.Text.Length;
-            EditModeOn?.Invoke(this, new EditorNotifyEventArgs(view, editor, s.ActiveRowIndex, s.ActiveColumnIndex));
         }
+        /// <summary>A drop-down list over a combo-box cell; picking an item stores it and raises ComboSelChange.</summary>
+        void ShowCombo(SheetView s, CellType.ComboBoxCellType type, Rectangle rc)
+        {
+            int row = s.ActiveRowIndex, column = s.ActiveColumnIndex;
+            var cb = new FpCombo { DropDownStyle = ComboBoxStyle.DropDownList, Bounds = rc };
+            cb.Items.AddRange(type.Items ?? new string[0]);
+            var cur = s.GetValue(row, column);
+            cb.SelectedIndex = type.EditorValue == CellType.EditorValue.Index && cur != null ? Math.Min(cb.Items.Count - 1, Convert.ToInt32(cur)) : cb.Items.IndexOf(SheetView.FormatText(cur));
+            cb.SelectedIndexChanged += (o, a) =>
+            {
+                if (cb.SelectedIndex < 0) return;
+                s.SetValue(row, column, type.Parse((string)cb.SelectedItem));
+                ComboSelChange?.Invoke(this, new EditorNotifyEventArgs(view, cb, row, column));
+            };
+            cb.Leave += (o, a) => { Controls.Remove(cb); cb.Dispose(); };
+            Controls.Add(cb); cb.BringToFront(); cb.Focus(); cb.DroppedDown = true;
+        }
+
         void EndEdit(bool commit)
         {
             if (!editor.Visible) return;
@@ -452,10 +507,7 @@ namespace FarPoint.Win.Spread
             {
                 var action = new CellEditUndoAction(s, s.ActiveRowIndex, s.ActiveColumnIndex, editor.Text);
                 if (AllowUndo) UndoManager.PerformUndoAction(action); else action.PerformUndoAction(view);
-                EditChange?.Invoke(this, new EditorNotifyEventArgs(view, editor, s.ActiveRowIndex, s.ActiveColumnIndex));
-                Change?.Invoke(this, new ChangeEventArgs(view, s.ActiveRowIndex, s.ActiveColumnIndex));
             }
-            EditModeOff?.Invoke(this, new EditorNotifyEventArgs(view, editor, s?.ActiveRowIndex ?? 0, s?.ActiveColumnIndex ?? 0));
             Focus();
         }
         void EditorKeyDown(object sender, KeyEventArgs e)
@@ -463,24 +515,18 @@ namespace FarPoint.Win.Spread
             if (e.KeyCode == Keys.Escape) { EndEdit(false); e.Handled = true; }
             else if (e.KeyCode == Keys.Enter || e.KeyCode == Keys.Tab) { EndEdit(true); MoveTo(ActiveSheet.ActiveRowIndex + (e.KeyCode == Keys.Enter ? 1 : 0), ActiveSheet.ActiveColumnIndex + (e.KeyCode == Keys.Tab ? 1 : 0), false); e.Handled = e.SuppressKeyPress = true; }
         }
-        public void StopCellEditing() => EndEdit(true);
-        public void CancelCellEditing() => EndEdit(false);
         internal SpreadView View => view;
     }
 
-    public enum ClipboardCopyOptions { All, AsString, AsStringSkipHidden }
     public enum CursorType { Normal, ColumnHeader, RowHeader, ColumnResize, RowResize, Corner, DragDrop, LockedCell }
-    public enum LegacyBehaviors { None }
 
     public class HitTestInformation
     {
         public HitTestType Type { get; set; }
-        public ViewportHitTestInformation ViewportInfo { get; set; }
+        internal ViewportHitTestInformation ViewportInfo { get; set; }
         public HeaderHitTestInformation HeaderInfo { get; set; }
-        public HeaderHitTestInformation ColumnHeaderInfo => Type == HitTestType.ColumnHeader ? HeaderInfo : null;
-        public HeaderHitTestInformation RowHeaderInfo => Type == HitTestType.RowHeader ? HeaderInfo : null;
     }
-    public class ViewportHitTestInformation { public ViewportHitTestInformation(int row, int column) { Row = row; Column = column; } public int Row { get; } public int Column { get; } }
+    internal class ViewportHitTestInformation { public ViewportHitTestInformation(int row, int column) { Row = row; Column = column; } public int Row { get; } public int Column { get; } }
     public class HeaderHitTestInformation
     {
         public HeaderHitTestInformation(int row, int column, int resizingColumn = -1) { Row = row; Column = column; ResizingColumn = resizingColumn; }
