@@ -25,19 +25,33 @@ namespace FarPoint.Win.Spread
     internal class CellStore
     {
         Dictionary<long, CellData> cells = new Dictionary<long, CellData>();
+        /// <summary>Goes up whenever a cell may change (handed out for writing, removed or moved).</summary>
+        public int Version;
         static long Key(int r, int c) => ((long)r << 32) | (uint)c;
         public CellData Get(int r, int c) { cells.TryGetValue(Key(r, c), out var d); return d; }
-        public CellData GetOrAdd(int r, int c) { long k = Key(r, c); if (!cells.TryGetValue(k, out var d)) cells[k] = d = new CellData(); return d; }
-        public void Remove(int r, int c) => cells.Remove(Key(r, c));
+        public CellData GetOrAdd(int r, int c) { Version++; long k = Key(r, c); if (!cells.TryGetValue(k, out var d)) cells[k] = d = new CellData(); return d; }
+        public void Remove(int r, int c) { Version++; cells.Remove(Key(r, c)); }
         public IEnumerable<KeyValuePair<(int r, int c), CellData>> All()
         { foreach (var kv in cells) yield return new KeyValuePair<(int, int), CellData>(((int)(kv.Key >> 32), (int)(uint)kv.Key), kv.Value); }
-        public void Clear() => cells.Clear();
+        public void Clear() { Version++; cells.Clear(); }
         /// <summary>Moves every cell through map (r,c) -> (r,c) or null to drop it.</summary>
         public void Remap(Func<int, int, (int, int)?> map)
         {
             var n = new Dictionary<long, CellData>();
             foreach (var kv in All()) { var t = map(kv.Key.r, kv.Key.c); if (t.HasValue) n[Key(t.Value.Item1, t.Value.Item2)] = kv.Value; }
-            cells = n;
+            cells = n; Version++;
+        }
+        int countedAt = -1, rows, columns;
+        /// <summary>One past the last row and column that hold a value or formula.</summary>
+        public (int rows, int columns) NonEmpty()
+        {
+            if (countedAt != Version)
+            {
+                rows = columns = 0;
+                foreach (var kv in cells) if (kv.Value.Value != null || kv.Value.Formula != null) { rows = Math.Max(rows, (int)(kv.Key >> 32) + 1); columns = Math.Max(columns, (int)(uint)kv.Key + 1); }
+                countedAt = Version;
+            }
+            return (rows, columns);
         }
     }
 
@@ -175,7 +189,7 @@ namespace FarPoint.Win.Spread
             int r2 = row < 0 ? this.rowCount : row + rowCount, c2 = column < 0 ? this.columnCount : column + columnCount;
             foreach (var kv in new List<KeyValuePair<(int r, int c), CellData>>(store.All()))
                 if (kv.Key.r >= r1 && kv.Key.r < r2 && kv.Key.c >= c1 && kv.Key.c < c2)
-                { if (dataOnly) { kv.Value.Value = null; kv.Value.Formula = null; } else store.Remove(kv.Key.r, kv.Key.c); }
+                { if (dataOnly) { store.Version++; kv.Value.Value = null; kv.Value.Formula = null; } else store.Remove(kv.Key.r, kv.Key.c); }
             owner?.Invalidate();
         }
         public void ClearRange(int row, int column, int rowCount, int columnCount) => ClearRange(row, column, rowCount, columnCount, false);
@@ -188,8 +202,8 @@ namespace FarPoint.Win.Spread
             return a;
         }
 
-        public int NonEmptyRowCount { get { int n = 0; foreach (var kv in store.All()) if (kv.Value.Value != null || kv.Value.Formula != null) n = Math.Max(n, kv.Key.r + 1); return n; } }
-        public int NonEmptyColumnCount { get { int n = 0; foreach (var kv in store.All()) if (kv.Value.Value != null || kv.Value.Formula != null) n = Math.Max(n, kv.Key.c + 1); return n; } }
+        public int NonEmptyRowCount => store.NonEmpty().rows;
+        public int NonEmptyColumnCount => store.NonEmpty().columns;
 
         // ---- rows and columns
         public void AddRows(int row, int count)
