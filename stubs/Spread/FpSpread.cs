@@ -25,7 +25,6 @@ namespace FarPoint.Win.Spread
     {
         internal readonly FpSpread owner;
         internal SpreadView(FpSpread owner) { this.owner = owner; }
-        public FpSpread Owner => owner;
         public SheetView GetSheetView() => owner.ActiveSheet;
         public int GetActiveRowViewportIndex() => 0;
         public int GetActiveColumnViewportIndex() => 0;
@@ -108,7 +107,7 @@ namespace FarPoint.Win.Spread
         readonly Dictionary<CursorType, Cursor> cursors = new Dictionary<CursorType, Cursor>();
         public void SetCursor(CursorType type, Cursor cursor) { cursors[type] = cursor; if (type == CursorType.Normal) Cursor = cursor ?? Cursors.Default; }
         Cursor GetCursor(CursorType type) => cursors.TryGetValue(type, out var c) ? c : Cursors.Default;
-        /// <summary>Prints the sheet (as its PrintInfo says) on the default printer.</summary>
+        /// <summary>Prints the sheet's cells that hold data, row by row, on the default printer.</summary>
         public void PrintSheet(SheetView sheet)
         {
             if (sheet == null) return;
@@ -128,7 +127,6 @@ namespace FarPoint.Win.Spread
                 doc.Print();
             }
         }
-        public void PrintSheet(int sheetIndex) => PrintSheet(Sheets[sheetIndex]);
 
         // ---- events the program handles
         public event EventHandler<EnterCellEventArgs> EnterCell;
