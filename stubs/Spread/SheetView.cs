@@ -75,7 +75,7 @@ namespace FarPoint.Win.Spread
         }
     }
     [Serializable]
-    internal class AxisData : CellData { public float? Size; public string Label; public bool? Visible; public bool? Resizable; public bool? Sortable; public int? MergePolicy; }
+    internal class AxisData : CellData { public float? Size; public bool? Visible; public bool? Resizable; }
 
     /// <summary>One sheet of a grid.</summary>
     [DesignTimeVisible(false), ToolboxItem(false)]
