@@ -21,7 +21,7 @@ namespace Extreme {
 		this.parent = vector; offset = start; this.stride = stride; } 
 		
 		public override bool IsElementWritable(int index) {
-			bool inRange  = index >= 0 && !(index > base.O);
+			bool inRange  = index >= 0 && !(index > base.Length - 1);
             if (!inRange) throw new System.ArgumentOutOfRangeException("index");
 			if (this.stride == 1)
 				return this.parent.IsElementWritable(offset + index);

@@ -23,7 +23,7 @@ namespace Extreme.Mathematics.LinearAlgebra
     /// its inputs.</para>
     /// </remarks>
     [System.Diagnostics.DebuggerTypeProxy(typeof(SparseVector.SparseVectorDebugView))]
-    public sealed class SparseVector : Vector, IHasDenseArray, QuasiVector <double>
+    public sealed class SparseVector : Vector, JO<double>, QO<double>
     {
         /// <summary>
         /// Parallel arrays: data[j] is the value stored at position indexes[j]. Only the first
@@ -155,7 +155,7 @@ namespace Extreme.Mathematics.LinearAlgebra
                 return;
 
             // Sort according to index
-            Sorting.Sort(this.indexes, this.data, 0, this.indexes.Length);
+            DV.BB(this.indexes, this.data, 0, this.indexes.Length);
 
             // Check for duplicate indexes:
             int lastIndex = this.indexes[0];
@@ -203,7 +203,7 @@ namespace Extreme.Mathematics.LinearAlgebra
         {
             // Only the live prefix is searched. When the index is absent, position receives the
             // slot where it would be inserted to keep the order.
-            return Sorting.BinarySearch(indexes, 0, nonZeroCount, index, out position);
+            return DV.O(indexes, 0, nonZeroCount, index, out position);
         }
 
         /// <summary>
@@ -212,7 +212,7 @@ namespace Extreme.Mathematics.LinearAlgebra
         /// </summary>
         bool LookupIndex(int index, int startPosition, out int position)
         {
-            return Sorting.BinarySearch(indexes,
+            return DV.O(indexes,
                 startPosition, nonZeroCount - startPosition, index, out position);
         }
 
@@ -274,18 +274,18 @@ namespace Extreme.Mathematics.LinearAlgebra
         /// Copies the source's stored entries to the end as they are, with no merging or
         /// reordering, so the caller is responsible for the order afterwards.
         /// </summary>
-        internal void AppendRange(QuasiVector <double> source)
+        internal void AppendRange(QO<double> source)
         {
-            SparseVectorStorage <double> storage = source.GetSparseStorage();
-            int newCount = nonZeroCount + storage.Count;
+            SU<double> storage = source.FE();
+            int newCount = nonZeroCount + storage.Size;
             if (newCount > indexes.Length)
                 Resize(Math.Max(2 * indexes.Length, newCount));
 
             // Data is copied starting from IndexOffset too, so the source's index and data arrays
             // must share the same offset.
-            Array.Copy(storage.Indexes, storage.IndexOffset, indexes, nonZeroCount, storage.Count);
-            Array.Copy(storage.Data, storage.IndexOffset, data, nonZeroCount, storage.Count);
-            nonZeroCount += storage.Count;
+            Array.Copy(storage.Indexes, storage.Beg, indexes, nonZeroCount, storage.Size);
+            Array.Copy(storage.Values, storage.Beg, data, nonZeroCount, storage.Size);
+            nonZeroCount += storage.Size;
         }
 
         /// <summary>
@@ -293,7 +293,7 @@ namespace Extreme.Mathematics.LinearAlgebra
         /// </summary>
         internal void Sort()
         {
-            Sorting.Sort(indexes, data, 0, nonZeroCount);
+            DV.BB(indexes, data, 0, nonZeroCount);
         }
 
         /// <summary>
@@ -535,7 +535,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             if (index < 0)
                 throw new ArgumentOutOfRangeException("index");
             if (index + this.Dimension > vector.Dimension)
-                throw Vector.CreateIndexedTargetVectorDimensionException("vector");
+                throw Vector.CreateTooShortException("vector");
 
             // Zeroes the target range first, because only stored entries are written below, and
             // any position without one must become zero.
@@ -787,7 +787,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             }
 
             // No guarantee that values are in the right order.
-            Sorting.Sort(indexes, data, 0, nonZeroCount);
+            DV.BB(indexes, data, 0, nonZeroCount);
         }
 
         /// <summary>
@@ -914,7 +914,7 @@ namespace Extreme.Mathematics.LinearAlgebra
                 denseArray[arrayIndexes[j]] += value * arrayValues[j];
         }
 
-        void IHasDenseArray.AddScaledTo(double[] denseArray, double value)
+        void JO<double>.DE(double[] denseArray, double value)
         {
             AddScaledTo(denseArray, value);
         }
@@ -935,7 +935,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             return sum;
         }
 
-        double IHasDenseArray.DotProduct(double[] denseArray)
+        double JO<double>.EE(double[] denseArray)
         {
             return DotProduct(denseArray);
         }
@@ -982,29 +982,29 @@ namespace Extreme.Mathematics.LinearAlgebra
             }
 
             // Check the type of the vector.
-            QuasiVector<double> qv = vector as QuasiVector<double>;
+            QO<double> qv = vector as QO<double>;
             if (qv != null)
             {
                 // When the other operand has sparse storage of its own, it is asked for it, and
                 // its count can shortcut the result.
-                SparseVectorStorage <double> qv_storage = qv.GetSparseStorage();
-                switch (qv_storage.Count)
+                SU<double> qv_storage = qv.FE();
+                switch (qv_storage.Size)
                 {
                     case 0:
                         return 0;
                     case 1:
                         // Its single stored entry is looked up in this vector; when there is no
                         // match the product is zero.
-                        int p = qv_storage.IndexOffset;
+                        int p = qv_storage.Beg;
                         int index = qv_storage.Indexes[p];
                         int i;
                         if (LookupIndex(index, out i))
-                            return data[i] * qv_storage.Data[p];
+                            return data[i] * qv_storage.Values[p];
                         else
                             return 0;
                 }
                 // Mixed: qv is not sparse and also does not have fast element access
-                return VectorOperations.DotProduct(this, qv);
+                return TU.DotProduct(this, qv);
             }
 
             double[] vectorData = this.data;
@@ -1447,9 +1447,9 @@ namespace Extreme.Mathematics.LinearAlgebra
         /// Exposes the live arrays without copying; the returned storage shares them with this
         /// vector.
         /// </summary>
-        SparseVectorStorage <double> QuasiVector <double> .GetSparseStorage()
+        SU<double> QO<double>.FE()
         {
-            return new SparseVectorStorage <double>(nonZeroCount, indexes, data);
+            return new SU<double>(nonZeroCount, indexes, data);
         }
 
         #endregion

@@ -985,7 +985,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// <inheritdoc />
 		protected override Vector<T> MultiplyAsLeftCore(TransposeOperation transpose, Vector<T> right, Vector<T> result)
 		{
-			Vector.CheckMvPreConditions(this, transpose, right, result);
+			ThrowHelper.CheckProductDimensions(this, right, transpose, result);
 
 			// Keeps only the transpose bits that are meaningful for T. The conjugate flag is
 			// dropped for real types.
@@ -1052,7 +1052,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		protected internal override Vector<T> MultiplyAndAddAsLeftFactorCore(T leftFactor, Vector<T> left, T productFactor,
 			TransposeOperation transpose, Vector<T> rightFactor, Vector<T> result)
 		{
-			Vector.CheckMvPreConditions(this, transpose, rightFactor, result);
+			ThrowHelper.CheckProductDimensions(this, rightFactor, transpose, result);
 
 			// lhs is zero: return leftFactor * left
 			if (Operations<T>.IsZero(productFactor))

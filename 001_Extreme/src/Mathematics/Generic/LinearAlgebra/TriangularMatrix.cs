@@ -474,7 +474,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         protected override Vector<T> MultiplyAsLeftCore(TransposeOperation transpose,
             Vector<T> right, Vector<T> result)
         {
-            DenseVector.CheckMultiplicationOperands(this, right, transpose, result);
+            ThrowHelper.CheckProductDimensions(this, right, transpose, result);
             var rdv = right as DenseVector<T>;
 
             if (!ReferenceEquals(rdv, null))
@@ -589,7 +589,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         protected internal override Vector<T> MultiplyAndAddAsLeftFactorCore(T leftFactor, Vector<T> left,
             T productFactor, TransposeOperation transpose, Vector<T> rightFactor, Vector<T> result)
         {
-            DenseVector.CheckMultiplicationOperands(this, rightFactor, transpose, result);
+            ThrowHelper.CheckProductDimensions(this, rightFactor, transpose, result);
             var rdv = rightFactor as DenseVector<T>;
             if (!ReferenceEquals(rdv, null))
             {

@@ -351,7 +351,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
         throw new ArgumentOutOfRangeException("index");
       // The whole vector, not only the band, must fit starting at index in the destination.
       if (index + Length > vector.Length)
-        throw Vector.VectorIsTooLarge("vector");
+        throw Vector.CreateTooShortException("vector");
 
       // Picks a type-specific path when the destination's concrete type is known. Any other vector
       // type falls back to the element-wise base implementation.
@@ -486,11 +486,11 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
     /// <returns>The updated left hand side vector.</returns>
     public override ComplexVector Add(DoubleComplex factor, ComplexVector vector)
     {
-      // A length mismatch calls VectorLengthMismatch without throwing its result, unlike CopyTo.
+      // A length mismatch throws, as in CopyTo.
       if (ReferenceEquals(vector, null))
         throw new ArgumentNullException("vector");
       if (Length != vector.Length)
-        Vector.VectorLengthMismatch("vector");
+        ThrowHelper.ThrowDimensionMismatch("vector");
 
       ComplexBandVector bandVector = vector as ComplexBandVector;
       if (!ReferenceEquals(bandVector, null))
@@ -539,7 +539,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
       if (ReferenceEquals(vector, null))
         throw new ArgumentNullException("vector");
       if (Length != vector.Length)
-        Vector.VectorLengthMismatch("vector");
+        ThrowHelper.ThrowDimensionMismatch("vector");
 
       // For two band vectors, only the overlap of the two bands can contribute. Example: bands
       // [2,6) and [4,9) overlap on [4,6), which gives 2 terms.
@@ -936,7 +936,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
       if (ReferenceEquals(vector2, null))
         throw new ArgumentNullException("vector2");
       if (vector2.Length != vector1.Length)
-        Vector.VectorLengthsAreNotEqual("vector1", "vector2");
+        ThrowHelper.ThrowDimensionMismatch("vector1", "vector2");
       // Swapping only the stored bands is valid only when both bands cover identical ranges.
       if (vector1.startIndex != vector2.startIndex || vector1.endIndex != vector2.endIndex)
         throw new ComponentReadOnlyException();

@@ -306,7 +306,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
 				throw new ArgumentOutOfRangeException("index");
 			// The target must have room for all of this vector's elements, starting at index.
 			if (index + this.length > vector.Length)
-				throw Vector.IncompatibleArgumentLength("vector");
+				throw Vector.CreateTooShortException("vector");
 
 			ComplexDenseVector u = vector as ComplexDenseVector;
 			if (!object.ReferenceEquals(u, null))
@@ -398,7 +398,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
 			// The array may be longer than the vector. Only the first length positions are
 			// overwritten.
 			if (length > array.Length)
-				throw Vector.IncompatibleArgumentLength("array");
+				throw Vector.CreateTooShortException("array");
 			CoreImplementations.LinearAlgebra.Copy(this.length, this.Storage, array);
 		}
 		#endregion
@@ -452,7 +452,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
 			// Lengths must match exactly, because the kernel walks both slices for the same number
 			// of elements.
 			if (this.Length != vector.Length)
-				throw Vector.IncompatibleArgumentLength("vector");
+				throw Vector.CreateTooShortException("vector");
 
 			ComplexDenseVector u = vector as ComplexDenseVector;
 			if (!object.ReferenceEquals(u, null))
@@ -553,7 +553,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
 			// Non-dense arguments use the base implementation. Dense ones go to the kernel, which
 			// conjugates the argument's components.
 			if (this.length != vector.length)
-				throw Vector.IncompatibleArgumentLength("vector");
+				throw Vector.CreateTooShortException("vector");
 			ComplexDenseVector u = vector as ComplexDenseVector;
 			if (object.ReferenceEquals(u, null))
 				return base.DotProduct(vector);

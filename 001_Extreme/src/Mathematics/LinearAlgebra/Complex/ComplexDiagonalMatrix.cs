@@ -66,7 +66,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex {
   /// <remarks>Use the corresponding <see cref="ComplexMatrix.CreateDiagonal(ComplexDenseVector)"/> method instead.</remarks>
   [Obsolete("Use the corresponding ComplexMatrix.CreateDiagonal() method instead.")]
   public ComplexDiagonalMatrix(DoubleComplex[] values)
-   : base(Vector.DimensionOf(values), Vector.DimensionOf(values)) {
+   : base(Vector.GetLength(values), Vector.GetLength(values)) {
    if (Object.ReferenceEquals(values, null))
     throw new ArgumentNullException("values");
 
@@ -77,7 +77,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex {
   /// <param name="values">An array containing the values for the diagonal of the 
   /// matrix to be created.</param>
   public ComplexDiagonalMatrix(ComplexVector values)
-   : base(Vector.DimensionOf(values), Vector.DimensionOf(values)) {
+   : base(Vector.GetLength(values), Vector.GetLength(values)) {
    if (Object.ReferenceEquals(values, null))
     throw new ArgumentNullException("values");
 

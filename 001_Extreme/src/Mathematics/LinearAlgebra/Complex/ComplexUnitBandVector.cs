@@ -560,7 +560,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
       // The whole vector, including zeros and the unit, must fit from index onward. For example, a
       // vector of dimension 5 copied at index 3 needs a target of dimension 8 or more.
       if (index + this.Dimension > vector.Dimension)
-        throw Vector.DestinationVectorTooSmall("vector");
+        throw Vector.CreateTooShortException("vector");
 
       // A dense target takes the fast path that works directly on its storage. Any other target
       // falls back to the base implementation.
