@@ -18,7 +18,7 @@ namespace Extreme.Mathematics.Generic
     /// something faster.
     /// </remarks>
     [Serializable]
-    public abstract partial class Vector<T> : IEnumerable<T>, IPermutable, IEquatable<Vector<T>>, IFormattable
+    public abstract partial class Vector<T> : IEnumerable<T>, IPermutable, IEquatable<Vector<T>>, IFormattable, IVector
     {
         private int length;
         private ArrayAttributes attributes = ArrayAttributes.Default;
@@ -191,6 +191,43 @@ namespace Extreme.Mathematics.Generic
         {
             get { return length; }
             internal set { length = value; }
+        }
+
+        /// <summary>
+        /// The name of the vector, or <c>null</c>.
+        /// </summary>
+        public string Name { get; set; }
+
+        /// <summary>
+        /// The format string for the elements, or <c>null</c>.
+        /// </summary>
+        public string FormatString { get; set; }
+
+        /// <summary>
+        /// The vector with elements of type <typeparamref name="U"/>: the vector itself when its
+        /// elements have that type, otherwise a copy with each element converted.
+        /// </summary>
+        public Vector<U> As<U>()
+        {
+            var same = this as Vector<U>;
+            if (!ReferenceEquals(same, null))
+                return same;
+            var result = Vector<U>.Create(length);
+            for (int i = 0; i < length; i++)
+                result.SetValue((U)Convert.ChangeType(GetValue(i), typeof(U), System.Globalization.CultureInfo.InvariantCulture), i);
+            result.Name = Name;
+            result.vectorIndex = vectorIndex;
+            return result;
+        }
+
+        object IVector.GetValue(int index)
+        {
+            return GetValue(index);
+        }
+
+        IVector IVector.GetValues(int startIndex, int endIndex, int stride)
+        {
+            return GetSubvector(startIndex, endIndex, stride, Intent.ReadOnly);
         }
 
         /// <summary>
