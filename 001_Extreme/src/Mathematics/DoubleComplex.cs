@@ -89,5 +89,13 @@ namespace Extreme.Mathematics
         {
             return string.Format(CultureInfo.CurrentCulture, "({0}, {1})", re, im);
         }
+
+        /// <summary>
+        /// The number as (re, im), each part formatted with the format string.
+        /// </summary>
+        public string ToString(string format, IFormatProvider provider)
+        {
+            return string.Format(provider, "({0}, {1})", re.ToString(format, provider), im.ToString(format, provider));
+        }
     }
 }

@@ -19,7 +19,7 @@ namespace Extreme.Mathematics
     [Serializable]
     public abstract partial class Vector : IEnumerable<double>, IPermutable, IEquatable<Vector>, IFormattable
     {
-        protected int length;
+        protected internal int length;
         private ArrayAttributes attributes = ArrayAttributes.Default;
 
         /// <summary>
@@ -625,6 +625,14 @@ namespace Extreme.Mathematics
         public double Norm(double order)
         {
             return NormInternal(order);
+        }
+
+        /// <summary>
+        /// The sum of the absolute values of the elements.
+        /// </summary>
+        public double OneNorm()
+        {
+            return NormInternal(1);
         }
 
         /// <summary>

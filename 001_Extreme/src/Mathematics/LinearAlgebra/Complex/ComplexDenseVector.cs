@@ -819,7 +819,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
 			for (int i = 0; i < componentArray.Length; i++)
 				componentArray[i] = DoubleComplex.FromPolar(amplitude.GetValue(i),
 					phase.GetValue(i));
-			return new ComplexDenseVector(componentArray, true);
+			return new ComplexDenseVector(componentArray.Length, componentArray, true);
 		}
 
 		/// <summary>

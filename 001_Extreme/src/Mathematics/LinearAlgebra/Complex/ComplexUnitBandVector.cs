@@ -638,7 +638,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
       // the band is written behind them.
       var n = Math.Max(0, this.startIndex + index - vector.StartIndex);
       if (n > 0)
-        ScalarOperations.Multiply<DoubleComplex>(n, DoubleComplex.Zero, vector.Storage);
+        Vector.ZeroNoCheck(n, vector.Storage);
       CoreImplementations.LinearAlgebra.Copy(
         this.endIndex - this.startIndex, this.storage,
         vector.Storage.From(n));
@@ -646,8 +646,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
       // no old values remain there.
       var m = Math.Max(0, vector.endIndex - (index + this.endIndex));
       if (m > 0)
-        ScalarOperations.Multiply<DoubleComplex>(m, DoubleComplex.Zero,
-          vector.Storage.From(
+        Vector.ZeroNoCheck(m, vector.Storage.From(
           n + this.endIndex - this.startIndex));
       return vector;
     }
@@ -736,7 +735,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
         throw new ArgumentNullException("vector");
       // Both operands must have the same dimension, because elements are matched by position.
       if (Dimension != vector.Dimension)
-        MathErrors.ThrowDifferentDimensions("vector");
+        ThrowHelper.ThrowDimensionMismatch("vector");
 
       var v = vector as ComplexBandVector;
       var uv = vector as ComplexUnitBandVector;
@@ -1159,7 +1158,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
       if (vector2 == null)
         throw new ArgumentNullException("vector2");
       if (vector2.Dimension != vector1.Dimension)
-        MathErrors.ThrowDifferentDimensions("vector1", "vector2");
+        ThrowHelper.ThrowDimensionMismatch("vector1", "vector2");
 
       // Only the stored bands are exchanged. The intervals and the unit position must therefore
       // match exactly, or the swapped values would land at other positions.

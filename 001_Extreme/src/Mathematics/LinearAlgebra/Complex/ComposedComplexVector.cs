@@ -63,7 +63,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
 			if (!object.ReferenceEquals(imaginaryPart, null))
 			{
 				if (realPart.Length != imaginaryPart.Length)
-					VectorExceptions.LengthMismatch(
+					ThrowHelper.ThrowDimensionMismatch(
 						"realPart", "imaginaryPart");
 			}
 

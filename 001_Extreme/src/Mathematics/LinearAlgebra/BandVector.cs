@@ -1,0 +1,92 @@
+using System;
+using Extreme.Collections;
+
+namespace Extreme.Mathematics.LinearAlgebra
+{
+    /// <summary>
+    /// A vector of real numbers whose elements are zero outside a band of indexes: element i of
+    /// the band, startIndex &lt;= i &lt;= endIndex, is values[offset + (i - startIndex) * stride].
+    /// </summary>
+    [Serializable]
+    public sealed class BandVector : Vector
+    {
+        private ArraySlice<double> storage;
+        private readonly int startIndex;
+        private readonly int endIndex;
+
+        /// <summary>
+        /// A band vector over the given storage; <paramref name="endIndex"/> is inclusive. With
+        /// <paramref name="shared"/> the array is used as it is, so writes through the vector
+        /// show up in it; otherwise the band is copied.
+        /// </summary>
+        public BandVector(int length, int startIndex, int endIndex, double[] values, int offset, int stride, bool shared)
+            : base(length)
+        {
+            if (startIndex < 0 || startIndex >= length)
+                throw new ArgumentOutOfRangeException("startIndex");
+            if (endIndex < startIndex || endIndex >= length)
+                throw new ArgumentOutOfRangeException("endIndex");
+            if (values == null)
+                throw new ArgumentNullException("values");
+            this.startIndex = startIndex;
+            this.endIndex = endIndex;
+            storage = new ArraySlice<double>(values, offset, stride);
+            if (!shared)
+                CloneData();
+        }
+
+        /// <summary>The first index of the band.</summary>
+        public int StartIndex
+        {
+            get { return startIndex; }
+        }
+
+        /// <summary>The last index of the band.</summary>
+        public int EndIndex
+        {
+            get { return endIndex; }
+        }
+
+        public override double GetValue(int index)
+        {
+            if (index < startIndex || index > endIndex)
+                return 0.0;
+            return storage.Values[storage.Offset + (index - startIndex) * storage.Stride];
+        }
+
+        /// <summary>
+        /// Sets an element of the band; outside the band only zero can be written.
+        /// </summary>
+        public override void SetValue(double value, int index)
+        {
+            if (index < startIndex || index > endIndex)
+            {
+                if (value != 0.0)
+                    throw new ComponentReadOnlyException();
+                return;
+            }
+            storage.Values[storage.Offset + (index - startIndex) * storage.Stride] = value;
+        }
+
+        public override bool IsElementWritable(int index)
+        {
+            return index >= startIndex && index <= endIndex && !Attributes.IsReadOnly;
+        }
+
+        public override int NonzeroCount
+        {
+            get { return endIndex - startIndex + 1; }
+        }
+
+        /// <summary>
+        /// Copies the band to an array of its own.
+        /// </summary>
+        public override void CloneData()
+        {
+            var band = new double[endIndex - startIndex + 1];
+            for (int i = 0; i < band.Length; i++)
+                band[i] = storage.Values[storage.Offset + i * storage.Stride];
+            storage = new ArraySlice<double>(band);
+        }
+    }
+}
