@@ -40,16 +40,16 @@ namespace Extreme
             pivots = new int[factors.RowCount];
             // The one-norm of the stored triangle is kept for the later condition estimate.
             matrixNorm = CoreImplementations<A>.LinearAlgebra.SymmetricMatrixNorm(MatrixNorm.OneNorm,
-                        factors.YF.StorageTriangle, factors.RowCount, factors.Storage);
+                        factors.Attributes.StorageTriangle, factors.RowCount, factors.Storage);
             CoreImplementations<A>.Decompositions.SymmetricDecompose(
-                factors.YF.StorageTriangle, factors.RowCount, factors.Storage, pivots, out int info);
+                factors.Attributes.StorageTriangle, factors.RowCount, factors.Storage, pivots, out int info);
             // Flags the matrix as singular when even the largest diagonal magnitude of D is below
             // 100·epsilon·‖A‖₁.
             if (Operations<A>.LessThan(Operations<A>.Abs(factors.Storage.Diagonal(0)[
                 CoreImplementations<A>.LinearAlgebra.AbsoluteMaxIndex(factors.RowCount,
                     factors.Storage.Diagonal(0))]), Operations<A>.Multiply(Operations<A>.Multiply(
                     Operations<A>.FromInt32(100), Operations<A>.Epsilon), norm))) SetSingular();
-            if (factors.YF.IsStoredInLowerTriangle)
+            if (factors.Attributes.IsStoredInLowerTriangle)
             {
                 var factor = TriangularMatrix<A>.ExtractLowerTriangle(factors);
                 LowerTriangularFactor = factor;
@@ -83,7 +83,7 @@ namespace Extreme
             var storage = result.AsDenseVector();
             rightHandSide.CopyTo(storage);
             Array1D<A> array1D = storage.YF();
-            CoreImplementations<A>.Decompositions.SymmetricSolve(factors.YF.StorageTriangle, factors.RowCount, 1,
+            CoreImplementations<A>.Decompositions.SymmetricSolve(factors.Attributes.StorageTriangle, factors.RowCount, 1,
                 factors.Storage, pivots, array1D.AsArray2DFrom(0, result.Length), out int info);
             storage.YF(array1D);
             return storage.CopyTo(result);
@@ -111,7 +111,7 @@ namespace Extreme
             var storage = result.AsDenseMatrix();
             rightHandSide.CopyTo(storage);
             Array2D<A> array2D = storage.YF();
-            CoreImplementations<A>.Decompositions.SymmetricSolve(factors.YF.StorageTriangle, factors.RowCount,
+            CoreImplementations<A>.Decompositions.SymmetricSolve(factors.Attributes.StorageTriangle, factors.RowCount,
                 result.ColumnCount, factors.Storage, pivots, array2D, out int info);
             storage.YF(array2D);
             return storage.CopyTo(result);
@@ -149,7 +149,7 @@ namespace Extreme
             // Unless overwrite is requested the inverse goes into a clone, so the factors stay
             // usable for later solves.
             if (!overwrite) matrix = (SymmetricMatrix<A>)factors.Clone();
-            CoreImplementations<A>.Decompositions.SymmetricInvert(factors.YF.StorageTriangle, factors.RowCount, matrix.Storage, pivots, out int info);
+            CoreImplementations<A>.Decompositions.SymmetricInvert(factors.Attributes.StorageTriangle, factors.RowCount, matrix.Storage, pivots, out int info);
             return matrix;
         }
 
@@ -158,7 +158,7 @@ namespace Extreme
             Decompose();
             int info;
             CoreImplementations<A>.Decompositions.SymmetricEstimateCondition(
-                factors.YF.StorageTriangle, factors.RowCount, factors.Storage, pivots, matrixNorm, out A reciprocalCondition, out info);
+                factors.Attributes.StorageTriangle, factors.RowCount, factors.Storage, pivots, matrixNorm, out A reciprocalCondition, out info);
             // The routine returns the reciprocal condition number, so an estimate of 0.01 gives
             // 100.
             return Operations<A>.Reciprocal(reciprocalCondition);

@@ -30,7 +30,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
             int info;
             CoreImplementations<A>.Decompositions.CholeskyDecompose(
-                matrix.YF.StorageTriangle, matrix.RowCount, 
+                matrix.Attributes.StorageTriangle, matrix.RowCount, 
                 matrix.Storage, out info);
 
             if (info > 0)

@@ -18,7 +18,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
             var matrix = BaseMatrix as SymmetricMatrix<A>;
             CoreImplementations<A>.Decompositions.CholeskyEstimateCondition(
-              matrix.YF.StorageTriangle, matrix.RowCount, matrix.Storage, oneNorm, out rcond, out info);
+              matrix.Attributes.StorageTriangle, matrix.RowCount, matrix.Storage, oneNorm, out rcond, out info);
 
             return Operations<A>.Reciprocal(rcond);
         }

@@ -179,6 +179,89 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             return this;
         }
 
+        /// <summary>
+        /// The elements in column-major order for a routine that works on them in place; a
+        /// row-major matrix is first stored in column-major order. Hand the array back with
+        /// <see cref="SetRawStorage"/>.
+        /// </summary>
+        internal Array2D<T> GetRawStorage()
+        {
+            if (elementOrder == MatrixElementOrder.RowMajor)
+                CloneData();
+            return storage;
+        }
+
+        /// <summary>
+        /// Makes <paramref name="values"/> the column-major storage of the matrix.
+        /// </summary>
+        internal void SetRawStorage(Array2D<T> values)
+        {
+            storage = values;
+            elementOrder = MatrixElementOrder.ColumnMajor;
+        }
+
+        /// <summary>The same as <see cref="GetRawStorage"/>.</summary>
+        internal new Array2D<T> YF()
+        {
+            return GetRawStorage();
+        }
+
+        /// <summary>The same as <see cref="SetRawStorage"/>.</summary>
+        internal void YF(Array2D<T> values)
+        {
+            SetRawStorage(values);
+        }
+
+        #region Decompositions
+
+        public override LUDecomposition<T> GetLUDecomposition(bool overwriteMatrix)
+        {
+            return DecompositionFactory<T>.Instance.CreateLU(this, overwriteMatrix);
+        }
+
+        /// <summary>
+        /// The Cholesky decomposition of the lower triangle; the matrix must be symmetric.
+        /// </summary>
+        public override CholeskyDecomposition<T> GetCholeskyDecomposition(bool overwriteMatrix)
+        {
+            if (!IsSymmetrical)
+                throw new InvalidOperationException();
+            var raw = overwriteMatrix ? GetRawStorage() : ToDenseMatrix().storage;
+            var symmetric = new SymmetricMatrix<T>(RowCount, raw.Values, MatrixTriangle.Lower, raw.Offset, raw.LeadingDimension, true);
+            return DecompositionFactory<T>.Instance.CreateCholesky(symmetric, true);
+        }
+
+        public override IndefiniteDecomposition<T> GetSymmetricIndefiniteDecomposition(bool overwriteMatrix)
+        {
+            if (!IsSymmetrical)
+                throw new InvalidOperationException();
+            return DecompositionFactory<T>.Instance.CreateSymmetricIndefinite(this, overwriteMatrix);
+        }
+
+        public override IndefiniteDecomposition<T> GetHermitianIndefiniteDecomposition(bool overwriteMatrix)
+        {
+            if (!IsHermitian)
+                throw new InvalidOperationException();
+            return DecompositionFactory<T>.Instance.CreateHermitianIndefinite(this, overwriteMatrix);
+        }
+
+        public override QRDecomposition<T> GetQRDecomposition(bool overwriteMatrix)
+        {
+            return DecompositionFactory<T>.Instance.CreateQR(this, overwriteMatrix);
+        }
+
+        public override SingularValueDecomposition<T> GetSingularValueDecomposition(SingularValueDecompositionFactors requestedFactors, bool overwriteMatrix)
+        {
+            return DecompositionFactory<T>.Instance.CreateSingularValue(this, requestedFactors, overwriteMatrix);
+        }
+
+        public override EigenvalueDecomposition<T> GetEigenvalueDecomposition(bool overwriteMatrix)
+        {
+            return DecompositionFactory<T>.Instance.CreateEigenvalue(this, overwriteMatrix);
+        }
+
+        #endregion
+
         public override void GetObjectData(SerializationInfo info, StreamingContext context)
         {
             base.GetObjectData(info, context);

@@ -17,7 +17,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
     /// </summary>
     /// <typeparam name="T">The numeric type of the vector components.</typeparam>
     [Serializable]
-    public class DenseVector<T> : Vector<T>, IEnumerable<T>, System.Collections.IEnumerable, ICloneable, ISerializable
+    public partial class DenseVector<T> : Vector<T>, IEnumerable<T>, System.Collections.IEnumerable, ICloneable, ISerializable
     {
         /// <summary>
         /// The components live in storage.Values at storage.Offset + i * storage.Stride for i in
