@@ -164,9 +164,27 @@ namespace Extreme.Mathematics
         /// The length of a vector that may be <c>null</c>, for constructors that check the vector
         /// in their body.
         /// </summary>
-        internal static int CheckLength(Vector vector)
+        internal static int GetLength(Vector vector)
         {
             return ReferenceEquals(vector, null) ? 0 : vector.Length;
+        }
+
+        /// <summary>
+        /// The same as <see cref="GetLength(Vector)"/>.
+        /// </summary>
+        internal static int CheckLength(Vector vector)
+        {
+            return GetLength(vector);
+        }
+
+        /// <summary>
+        /// The array as a vector that uses it for storage; <c>null</c> gives <c>null</c>.
+        /// </summary>
+        public static explicit operator Vector(double[] values)
+        {
+            if (values == null)
+                return null;
+            return Create(values, true);
         }
 
         /// <summary>
@@ -625,6 +643,31 @@ namespace Extreme.Mathematics
         public double Norm(double order)
         {
             return NormInternal(order);
+        }
+
+        /// <summary>
+        /// The sum of the squares of the elements.
+        /// </summary>
+        public double NormSquared()
+        {
+            double sum = 0;
+            for (int i = 0; i < length; i++)
+            {
+                double value = GetValue(i);
+                sum += value * value;
+            }
+            return sum;
+        }
+
+        /// <summary>
+        /// The product of the elements.
+        /// </summary>
+        public double Product()
+        {
+            double product = 1;
+            for (int i = 0; i < length; i++)
+                product *= GetValue(i);
+            return product;
         }
 
         /// <summary>

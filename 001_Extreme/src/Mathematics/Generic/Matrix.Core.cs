@@ -10,6 +10,22 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
     partial class LinearOperator<T>
     {
         /// <summary>
+        /// result = this * vector; a new vector when <paramref name="result"/> is <c>null</c>.
+        /// </summary>
+        public Vector<T> MultiplyInto(Vector<T> vector, Vector<T> result)
+        {
+            return MultiplyInto(this, TransposeOperation.None, vector, result);
+        }
+
+        /// <summary>
+        /// result = op(this) * vector, where op is set by <paramref name="transpose"/>.
+        /// </summary>
+        public Vector<T> MultiplyInto(TransposeOperation transpose, Vector<T> vector, Vector<T> result)
+        {
+            return MultiplyInto(this, transpose, vector, result);
+        }
+
+        /// <summary>
         /// Which operand of an operation the shape of the result follows.
         /// </summary>
         internal enum ResultKind
@@ -205,6 +221,69 @@ namespace Extreme.Mathematics.Generic
         public static BandMatrix<T> CreateBanded(int rowCount, int columnCount, int lowerBandwidth, int upperBandwidth)
         {
             return new BandMatrix<T>(rowCount, columnCount, lowerBandwidth, upperBandwidth);
+        }
+
+        /// <summary>
+        /// Creates a matrix whose elements all have the given value, which cannot be changed.
+        /// </summary>
+        public static ConstantMatrix<T> CreateConstant(int rowCount, int columnCount, T value)
+        {
+            return new ConstantMatrix<T>(rowCount, columnCount, value);
+        }
+
+        /// <summary>
+        /// Creates a Hermitian matrix of zeros.
+        /// </summary>
+        public static HermitianMatrix<T> CreateHermitian(int dimension)
+        {
+            return new HermitianMatrix<T>(dimension);
+        }
+
+        /// <summary>
+        /// Creates a Hermitian matrix from the given triangle of a column-major array.
+        /// </summary>
+        public static HermitianMatrix<T> CreateHermitian(int dimension, T[] values, MatrixTriangle storedTriangle)
+        {
+            return new HermitianMatrix<T>(dimension, values, storedTriangle);
+        }
+
+        /// <summary>
+        /// Creates an upper triangular band matrix with <paramref name="bandwidth"/> diagonals
+        /// above the main diagonal.
+        /// </summary>
+        public static BandMatrix<T> CreateUpperBanded(int rowCount, int columnCount, int bandwidth, MatrixDiagonal diagonalMode)
+        {
+            return new BandMatrix<T>(MatrixTriangle.Upper, rowCount, columnCount, bandwidth, diagonalMode);
+        }
+
+        /// <summary>
+        /// Creates a lower triangular band matrix with <paramref name="bandwidth"/> diagonals
+        /// below the main diagonal.
+        /// </summary>
+        public static BandMatrix<T> CreateLowerBanded(int rowCount, int columnCount, int bandwidth, MatrixDiagonal diagonalMode)
+        {
+            return new BandMatrix<T>(MatrixTriangle.Lower, rowCount, columnCount, bandwidth, diagonalMode);
+        }
+
+        /// <summary>
+        /// Creates a symmetric band matrix with <paramref name="bandwidth"/> diagonals on each side
+        /// of the main diagonal.
+        /// </summary>
+        public static BandMatrix<T> CreateSymmetricBanded(int dimension, int bandwidth)
+        {
+            return new BandMatrix<T>(dimension, bandwidth);
+        }
+
+        /// <summary>
+        /// result = op(left) * op(right); a new dense matrix when <paramref name="result"/> is
+        /// <c>null</c>.
+        /// </summary>
+        public static Matrix<T> MultiplyInto(Matrix<T> left, TransposeOperation leftOperation,
+            Matrix<T> right, TransposeOperation rightOperation, Matrix<T> result)
+        {
+            if (ReferenceEquals(left, null))
+                throw new ArgumentNullException("left");
+            return left.MultiplyCore(MatrixOperationSide.Left, leftOperation, right, rightOperation, result);
         }
 
         #endregion
@@ -447,6 +526,14 @@ namespace Extreme.Mathematics.Generic
                             return false;
                 return true;
             }
+        }
+
+        /// <summary>
+        /// A copy that shares the storage of this matrix.
+        /// </summary>
+        internal Matrix<T> ShallowCopy()
+        {
+            return (Matrix<T>)MemberwiseClone();
         }
 
         /// <summary>
@@ -946,6 +1033,26 @@ namespace Extreme.Mathematics.Generic
                 for (int i = 0; i < RowCount; i++)
                     result.SetValue(Operations<T>.Multiply(factors.GetValue(j), GetValue(i, j)), i, j);
             return result;
+        }
+
+        /// <summary>
+        /// Multiplies row i by factors[i], in place.
+        /// </summary>
+        public Matrix<T> ScaleRowsInPlace(Vector<T> factors)
+        {
+            if (ReferenceEquals(factors, null))
+                throw new ArgumentNullException("factors");
+            return ScaleRowsCore(factors, this);
+        }
+
+        /// <summary>
+        /// Multiplies column j by factors[j], in place.
+        /// </summary>
+        public Matrix<T> ScaleColumnsInPlace(Vector<T> factors)
+        {
+            if (ReferenceEquals(factors, null))
+                throw new ArgumentNullException("factors");
+            return ScaleColumnsCore(factors, this);
         }
 
         public T Norm(MatrixNorm norm)

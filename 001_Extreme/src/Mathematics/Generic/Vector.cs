@@ -167,6 +167,25 @@ namespace Extreme.Mathematics.Generic
         }
 
         /// <summary>
+        /// The length of a vector that may be <c>null</c>, for constructors that check the vector
+        /// in their body.
+        /// </summary>
+        internal static int GetLength(Vector<T> vector)
+        {
+            return ReferenceEquals(vector, null) ? 0 : vector.Length;
+        }
+
+        /// <summary>
+        /// The array as a vector that uses it for storage; <c>null</c> gives <c>null</c>.
+        /// </summary>
+        public static explicit operator Vector<T>(T[] values)
+        {
+            if (values == null)
+                return null;
+            return Create(values, true);
+        }
+
+        /// <summary>
         /// The exception for a destination vector or array that is too short for the elements.
         /// </summary>
         internal static Exception CreateTooShortException(string name)
@@ -634,6 +653,31 @@ namespace Extreme.Mathematics.Generic
             for (int i = 0; i < length; i++)
                 result = Operations<T>.Add(result, Operations<T>.ConjugateMultiply(GetValue(i), vector.GetValue(i)));
             return result;
+        }
+
+        /// <summary>
+        /// The sum of the squared moduli of the elements.
+        /// </summary>
+        public T NormSquared()
+        {
+            T sum = Operations<T>.Zero;
+            for (int i = 0; i < length; i++)
+            {
+                T value = GetValue(i);
+                sum = Operations<T>.Add(sum, Operations<T>.ConjugateMultiply(value, value));
+            }
+            return sum;
+        }
+
+        /// <summary>
+        /// The product of the elements.
+        /// </summary>
+        public T Product()
+        {
+            T product = Operations<T>.One;
+            for (int i = 0; i < length; i++)
+                product = Operations<T>.Multiply(product, GetValue(i));
+            return product;
         }
 
         public T Norm()

@@ -5,14 +5,15 @@ namespace Extreme.Mathematics.LinearAlgebra
 {
     /// <summary>
     /// A vector of real numbers whose elements are zero outside a band of indexes: element i of
-    /// the band, startIndex &lt;= i &lt;= endIndex, is values[offset + (i - startIndex) * stride].
+    /// the band, startIndex &lt;= i &lt; endIndex, is values[offset + (i - startIndex) * stride].
+    /// The constructor takes the last index of the band; the field endIndex is one past it.
     /// </summary>
     [Serializable]
     public sealed class BandVector : Vector
     {
         private ArraySlice<double> storage;
-        private readonly int startIndex;
-        private readonly int endIndex;
+        internal readonly int startIndex;
+        internal readonly int endIndex;
 
         /// <summary>
         /// A band vector over the given storage; <paramref name="endIndex"/> is inclusive. With
@@ -29,27 +30,23 @@ namespace Extreme.Mathematics.LinearAlgebra
             if (values == null)
                 throw new ArgumentNullException("values");
             this.startIndex = startIndex;
-            this.endIndex = endIndex;
+            this.endIndex = endIndex + 1;
             storage = new ArraySlice<double>(values, offset, stride);
             if (!shared)
                 CloneData();
         }
 
-        /// <summary>The first index of the band.</summary>
-        public int StartIndex
+        /// <summary>
+        /// The band elements as a slice of the storage array.
+        /// </summary>
+        public ArraySlice<double> Storage
         {
-            get { return startIndex; }
-        }
-
-        /// <summary>The last index of the band.</summary>
-        public int EndIndex
-        {
-            get { return endIndex; }
+            get { return storage; }
         }
 
         public override double GetValue(int index)
         {
-            if (index < startIndex || index > endIndex)
+            if (index < startIndex || index >= endIndex)
                 return 0.0;
             return storage.Values[storage.Offset + (index - startIndex) * storage.Stride];
         }
@@ -59,7 +56,7 @@ namespace Extreme.Mathematics.LinearAlgebra
         /// </summary>
         public override void SetValue(double value, int index)
         {
-            if (index < startIndex || index > endIndex)
+            if (index < startIndex || index >= endIndex)
             {
                 if (value != 0.0)
                     throw new ComponentReadOnlyException();
@@ -70,12 +67,12 @@ namespace Extreme.Mathematics.LinearAlgebra
 
         public override bool IsElementWritable(int index)
         {
-            return index >= startIndex && index <= endIndex && !Attributes.IsReadOnly;
+            return index >= startIndex && index < endIndex && !Attributes.IsReadOnly;
         }
 
         public override int NonzeroCount
         {
-            get { return endIndex - startIndex + 1; }
+            get { return endIndex - startIndex; }
         }
 
         /// <summary>
@@ -83,7 +80,7 @@ namespace Extreme.Mathematics.LinearAlgebra
         /// </summary>
         public override void CloneData()
         {
-            var band = new double[endIndex - startIndex + 1];
+            var band = new double[endIndex - startIndex];
             for (int i = 0; i < band.Length; i++)
                 band[i] = storage.Values[storage.Offset + i * storage.Stride];
             storage = new ArraySlice<double>(band);

@@ -81,7 +81,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 		public override DenseVector AddProductToVector(double alpha,
 			Vector vector, TransposeOperation trans, double beta, DenseVector resultVector)
 		{
-			CheckMatrixVectorArguments(this, vector, trans, resultVector);
+			ThrowHelper.CheckProductDimensions(this, vector, trans, resultVector);
 
 			// Scale the y vector if beta is not 1
 			if (beta == 0)

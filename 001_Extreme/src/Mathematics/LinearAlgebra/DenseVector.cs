@@ -70,6 +70,7 @@ namespace Extreme.Mathematics.LinearAlgebra
         public ArraySlice<double> Storage
         {
             get { return storage; }
+            internal set { storage = value; }
         }
 
         public double[] StorageArray

@@ -951,11 +951,11 @@ namespace Extreme.Mathematics.LinearAlgebra
             currentColumn.Storage.Values,
             currentColumn.Storage.Offset + 1 + currentColumn.Storage.Stride,
             currentColumn.Storage.Stride);
-          currentColumn.RowCount--;
+          currentColumn.Length--;
           // When the input was already dense this shifts the caller's vector in place. That is why
           // the dense case returns earlier and never reaches this loop.
           denseVector.Storage = denseVector.Storage.Increment();
-          denseVector.RowCount--;
+          denseVector.Length--;
         }
       }
       else
@@ -969,9 +969,9 @@ namespace Extreme.Mathematics.LinearAlgebra
             currentColumn.Storage.Values,
             currentColumn.Storage.Offset + 1 + currentColumn.Storage.Stride,
             currentColumn.Storage.Stride);
-          currentColumn.RowCount--;
+          currentColumn.Length--;
           denseVector.Storage = denseVector.Storage.Increment();
-          denseVector.RowCount--;
+          denseVector.Length--;
         }
       }
       return this;

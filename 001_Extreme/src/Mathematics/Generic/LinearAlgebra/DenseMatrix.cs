@@ -123,12 +123,28 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </summary>
         public override void CloneData()
         {
-            var copy = new Array2D<T>(RowCount, ColumnCount);
+            CloneData(MatrixElementOrder.ColumnMajor);
+        }
+
+        /// <summary>
+        /// Copies the elements to a new array of exactly RowCount by ColumnCount elements in the
+        /// given order.
+        /// </summary>
+        public void CloneData(MatrixElementOrder order)
+        {
+            int rows = order == MatrixElementOrder.RowMajor ? ColumnCount : RowCount;
+            int columns = order == MatrixElementOrder.RowMajor ? RowCount : ColumnCount;
+            var copy = new Array2D<T>(rows, columns);
             for (int j = 0; j < ColumnCount; j++)
                 for (int i = 0; i < RowCount; i++)
-                    copy[i, j] = GetValue(i, j);
+                {
+                    if (order == MatrixElementOrder.RowMajor)
+                        copy[j, i] = GetValue(i, j);
+                    else
+                        copy[i, j] = GetValue(i, j);
+                }
             storage = copy;
-            elementOrder = MatrixElementOrder.ColumnMajor;
+            elementOrder = order;
             Attributes = Attributes | ArrayAttributes.Default;
         }
 

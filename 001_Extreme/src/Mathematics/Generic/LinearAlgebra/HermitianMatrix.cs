@@ -359,7 +359,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             DenseMatrix<T> dense = matrix as DenseMatrix<T>;
             if (dense != null)
             {
-                var storage = dense.AsArray2D();
+                var storage = dense.GetRawStorage();
                 if (side == MatrixOperationSide.Left)
                 {
                     // The mask reduces ConjugateTranspose to what the element type supports, which
@@ -1084,7 +1084,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (denseMatrix == null)
                 denseMatrix = matrix.ToDenseMatrix();
 
-            var storage = denseMatrix.AsArray2D();
+            var storage = denseMatrix.GetRawStorage();
             CoreImplementations<T>.LinearAlgebra.HermitianRankUpdate(
                 this.triangleMode, TransposeOperation.None, RowCount, denseMatrix.ColumnCount,
                 factor, storage, Operations<T>.One, this.storage);

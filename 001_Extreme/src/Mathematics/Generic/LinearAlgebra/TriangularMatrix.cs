@@ -485,7 +485,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 DenseVector<T> rMatrixVector = result as DenseVector<T>;
                 // When the caller gives no dense result, a new dense vector sized to the product's
                 // rows is used as the work area.
-                if (ReferenceEquals(rMatrixVector, null)) rMatrixVector = Vector<T>.Create(GetRows(transpose));
+                if (ReferenceEquals(rMatrixVector, null)) rMatrixVector = Vector<T>.Create(GetRowCount(transpose));
 
                 int thisRowCount, thisColumnCount;
                 if (transpose == TransposeOperation.None || transpose == TransposeOperation.Conjugate)
@@ -791,11 +791,11 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             }
             // The dense result's storage is taken out for the in-place solve and put back
             // afterward.
-            var resultStorage = denseResult.GetStorage();
+            var resultStorage = denseResult.GetRawStorage();
             CoreImplementations<T>.LinearAlgebra.TriangularSolveInPlace(MatrixOperationSide.Left, tri, operation,
                 DiagonalMode, result.RowCount, result.ColumnCount, Operations<T>.One,
                 storage, resultStorage); // dtrsm
-            denseResult.SetStorage(resultStorage);
+            denseResult.SetRawStorage(resultStorage);
             return denseResult.CopyTo(result);
         }
 
