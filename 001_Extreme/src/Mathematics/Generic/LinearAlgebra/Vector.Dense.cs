@@ -1836,7 +1836,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // zeros (but no other values).
             CoreImplementations<T>.LinearAlgebra.MultiplyAndAddInPlace(
                 op, m_rows, m_columns, Operations<T>.One, matrix.Storage, vector.Storage, Operations<T>.Zero,
-                destination);
+                new ArraySlice<T>(destination));
 
             // destination is used directly as the new vector's storage without another copy.
             return Vector<T>.Create(destination, true);
