@@ -275,6 +275,17 @@ namespace Extreme.Mathematics.Generic
         }
 
         /// <summary>
+        /// result = factor * matrix; a new dense matrix when <paramref name="result"/> is
+        /// <c>null</c>.
+        /// </summary>
+        public static Matrix<T> MultiplyInto(T factor, Matrix<T> matrix, Matrix<T> result)
+        {
+            if (ReferenceEquals(matrix, null))
+                throw new ArgumentNullException("matrix");
+            return matrix.MultiplyCore(factor, result);
+        }
+
+        /// <summary>
         /// result = op(left) * op(right); a new dense matrix when <paramref name="result"/> is
         /// <c>null</c>.
         /// </summary>
@@ -675,6 +686,16 @@ namespace Extreme.Mathematics.Generic
             return GetSubmatrix(startRow, endRow, 1, startColumn, endColumn, 1, TransposeOperation.None);
         }
 
+        /// <summary>
+        /// The rows and columns in the given ranges, as a view.
+        /// </summary>
+        public Matrix<T> GetSubmatrix(Range rows, Range columns)
+        {
+            int endRow = rows.IsAll ? RowCount - 1 : rows.EndIndex;
+            int endColumn = columns.IsAll ? ColumnCount - 1 : columns.EndIndex;
+            return GetSubmatrix(rows.StartIndex, endRow, rows.Stride, columns.StartIndex, endColumn, columns.Stride, TransposeOperation.None);
+        }
+
         public Matrix<T> GetSubmatrix(int startRow, int endRow, int rowStride, int startColumn, int endColumn, int columnStride)
         {
             return GetSubmatrix(startRow, endRow, rowStride, startColumn, endColumn, columnStride, TransposeOperation.None);
@@ -1038,6 +1059,24 @@ namespace Extreme.Mathematics.Generic
         /// <summary>
         /// Multiplies row i by factors[i], in place.
         /// </summary>
+        [Obsolete("Use the ScaleRowsInPlace method instead.")]
+        public Matrix<T> ScaleRows(Vector<T> factors)
+        {
+            return ScaleRowsInPlace(factors);
+        }
+
+        /// <summary>
+        /// Multiplies column j by factors[j], in place.
+        /// </summary>
+        [Obsolete("Use the ScaleColumnsInPlace method instead.")]
+        public Matrix<T> ScaleColumns(Vector<T> factors)
+        {
+            return ScaleColumnsInPlace(factors);
+        }
+
+        /// <summary>
+        /// Multiplies row i by factors[i], in place.
+        /// </summary>
         public Matrix<T> ScaleRowsInPlace(Vector<T> factors)
         {
             if (ReferenceEquals(factors, null))
@@ -1184,6 +1223,49 @@ namespace Extreme.Mathematics.Generic
             for (int j = 0; j < first.ColumnCount; j++)
                 for (int i = 0; i < first.RowCount; i++)
                     result.SetValue(function(first.GetValue(i, j), second.GetValue(i, j)), i, j);
+            return result;
+        }
+
+        /// <summary>
+        /// The matrix that receives a product of <paramref name="rowCount"/> by
+        /// <paramref name="columnCount"/> elements: a new dense matrix when
+        /// <paramref name="result"/> is <c>null</c>, otherwise <paramref name="result"/> after a
+        /// shape check, with all its elements set to zero.
+        /// </summary>
+        internal static Matrix<T> CreateDenseProductMatrix(Matrix<T> result, int rowCount, int columnCount)
+        {
+            if (ReferenceEquals(result, null))
+                return Create(rowCount, columnCount);
+            return ClearResult(result, rowCount, columnCount);
+        }
+
+        /// <summary>
+        /// As <see cref="CreateDenseProductMatrix"/>, with a new sparse matrix when
+        /// <paramref name="result"/> is <c>null</c>.
+        /// </summary>
+        internal static Matrix<T> CreateProductMatrix(Matrix<T> result, int rowCount, int columnCount)
+        {
+            if (ReferenceEquals(result, null))
+                return CreateSparse(rowCount, columnCount);
+            return ClearResult(result, rowCount, columnCount);
+        }
+
+        /// <summary>
+        /// The same as <see cref="CreateDenseProductMatrix"/>.
+        /// </summary>
+        internal static Matrix<T> GetEmptyClone(Matrix<T> result, int rowCount, int columnCount)
+        {
+            return CreateDenseProductMatrix(result, rowCount, columnCount);
+        }
+
+        private static Matrix<T> ClearResult(Matrix<T> result, int rowCount, int columnCount)
+        {
+            if (result.RowCount != rowCount)
+                throw ThrowHelper.RowCountMismatch("result");
+            if (result.ColumnCount != columnCount)
+                throw ThrowHelper.ColumnCountMismatch("result");
+            foreach (var element in new List<RowColumnValueTriplet<T>>(result.NonzeroComponents))
+                result.SetValue(Operations<T>.Zero, element.Row, element.Column);
             return result;
         }
 

@@ -1434,7 +1434,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// </remarks>
 		public override Vector<T> SolveInto(TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
 		{
-			CheckState();
+			YF();
 			LinearOperator<T>.YF(rightHandSide, "rightHandSide");
 
 			if (ColumnCount != rightHandSide.Length)
@@ -1497,9 +1497,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// </remarks>
 		public override Matrix<T> SolveInto(TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
 		{
-			CheckState();
+			YF();
 			LinearOperator<T>.YF(rightHandSide, "rightHandSide");
-			this.CheckSize(rightHandSide, "rightHandSide");
+			ZF(rightHandSide, "rightHandSide");
 
 			DenseMatrix<T> inPlaceMatrix;
 
@@ -1516,7 +1516,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 					if (ReferenceEquals(result, null))
 						result = Matrix<T>.Create(rightHandSide.RowCount, rightHandSide.ColumnCount);
 					else
-						rightHandSide.CheckSize("rightHandSide", result, "result");
+						rightHandSide.YF("rightHandSide", result, "result");
 
 					if (Operations<T>.IsZero(GetDiagonal().AbsoluteMin()))
 						throw new MatrixSingularException();
@@ -1549,7 +1549,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// </remarks>
 		public override T GetDeterminant()
 		{
-			CheckState();
+			YF();
 			T determinant;
 
 			switch (Structure)
@@ -1589,7 +1589,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// <exception cref="MatrixSingularException">The inverse of this matrix does not exist.</exception>
 		public override Matrix<T> GetInverse(bool overwrite)
 		{
-			CheckState();
+			YF();
 			switch (Structure)
 			{
 				case MatrixStructure.General:

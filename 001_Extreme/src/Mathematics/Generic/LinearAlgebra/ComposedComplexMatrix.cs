@@ -57,7 +57,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (ReferenceEquals(realPart, null))
                 throw new ArgumentNullException("realPart");
             if (!ReferenceEquals(imaginaryPart, null))
-                realPart.CheckDimensionsMatch("realPart", imaginaryPart, "imaginaryPart");
+                realPart.YF("realPart", imaginaryPart, "imaginaryPart");
 
             re = realPart;
             im = imaginaryPart;
@@ -113,8 +113,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </remarks>
         public override bool IsElementWritable(int row, int column)
         {
-            CheckRowIndex(row);
-            CheckColumnIndex(column);
+            YF(row);
+            ZF(column);
 
             // An element is writable only if both parts accept writes at that position.
             return re.IsElementWritable(row, column) && (ReferenceEquals(im, null) || im.IsElementWritable(row, column));

@@ -138,7 +138,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             Vector<T> result)
         {
             // Validate parameters
-            this.CheckRightAndResult(transpose, rightFactor, result);
+            ThrowHelper.CheckProductDimensions(this, rightFactor, transpose, result);
 
             // The mask is applied to the operation before OperateConditionally reads it.
             transpose &= Operations<T>.TransposeMask;
@@ -171,7 +171,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
         {
             // Validate is called before the size checks that follow.
-            Validate();
+            YF();
 
             // The right-hand side is checked before the matrix size.
             LinearOperator<T>.YF(rightHandSide, "rightHandSide");
@@ -190,7 +190,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
         {
             // Validate is called before the size checks that follow.
-            Validate();
+            YF();
 
             // The right-hand side is checked before the matrix size.
             LinearOperator<T>.YF(rightHandSide, "rightHandSide");
@@ -215,7 +215,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override T GetDeterminant()
         {
             // Validate is called before the row count is read.
-            Validate();
+            YF();
 
             // The result depends only on the row count; with one row it is the value itself.
             if (RowCount == 1)
@@ -358,7 +358,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Matrix<T> GetInverse(Boolean overwrite)
         {
             // Validate is called before the checks that follow.
-            Validate();
+            YF();
 
             // A nonzero value is checked here, so Reciprocal never receives zero.
             if (RowCount > 1 || Operations<T>.IsZero(value))

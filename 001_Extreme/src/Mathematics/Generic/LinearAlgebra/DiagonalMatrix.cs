@@ -352,7 +352,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         {
             if (object.ReferenceEquals(matrix, null)) throw new ArgumentNullException("matrix");
             int m, n;
-            MatrixExtensions.ValidateProductMatrixDimensions(matrix, TransposeOperation.None, diagonalMatrix, TransposeOperation.None, out m, out n);
+            ThrowHelper.CheckProductDimensions(matrix, TransposeOperation.None, diagonalMatrix, TransposeOperation.None, out m, out n);
 
             // The result will contain elements from (only) as many rows as the
             // matrix on the left has:
@@ -436,7 +436,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </exception>
         public override Vector<T> SolveInto(TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
         {
-            this.Validate();
+            this.YF();
             LinearOperator<T>.YF(rightHandSide, "rightHandSide");
             if (RowCount != rightHandSide.Length)
                 throw new DimensionMismatchException(DimensionType.Length,
@@ -489,10 +489,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </exception>
         public override Matrix<T> SolveInto(TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
         {
-            this.Validate();
+            this.YF();
             LinearOperator<T>.YF(rightHandSide, "rightHandSide");
             if (RowCount != rightHandSide.RowCount)
-                throw MatrixExtensions.NewDimensionMismatchExceptionForMatrixMatrixMultiplication("rightHandSide");
+                throw ThrowHelper.RowCountMismatch("rightHandSide");
             if (IsSingular())
                 throw new MatrixSingularException();
             Vector<T> d = ((operation & TransposeOperation.Conjugate) == 0) ? diagonal : this.diagonal.Conjugate();
@@ -508,7 +508,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// <returns>Product of all diagonal elements.</returns>
         public override T GetDeterminant()
         {
-            this.Validate();
+            this.YF();
             // A matrix whose only stored diagonal is off the main diagonal has a zero main
             // diagonal, so its determinant is zero.
             if (index != 0) return Operations<T>.Zero;
@@ -602,7 +602,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </exception>
         public override Matrix<T> GetInverse(bool overwrite)
         {
-            this.Validate();
+            this.YF();
             if (IsSingular())
                 throw new MatrixSingularException();
 
@@ -905,7 +905,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 throw new ArgumentNullException("matrix");
 
             int m, n;
-            MatrixExtensions.ValidateProductMatrixDimensions(side, this, operation, matrix, otherOperation, out m, out n);
+            ThrowHelper.CheckProductDimensions(side, this, operation, matrix, otherOperation, out m, out n);
 
             // This must be recorded before result is replaced, because afterwards it is never
             // null.

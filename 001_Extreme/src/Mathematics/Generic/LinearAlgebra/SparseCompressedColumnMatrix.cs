@@ -238,7 +238,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </summary>
         private bool TryFindIndex(int rowIndex, int column, out int index)
         {
-            return IndexSearch.TryFindIndex(
+            return DV.O(
                 rows,
                 pointerB[column],
                 pointerE[column] - pointerB[column],
@@ -961,7 +961,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (leftOperation != rightOperation)
                 return base.AddScaledAsLeftCore(leftOperation, factor, matrix, rightOperation, result);
 
-            MatrixChecks.CheckSameDimensions(this, leftOperation, rightOperation, matrix);
+            ThrowHelper.CheckDimensionsAdd(this, leftOperation, rightOperation, matrix);
 
             SparseCompressedColumnMatrix<T> resultMatrix =
                 new SparseCompressedColumnMatrix<T>(
@@ -1068,7 +1068,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             Vector<T> rightFactor,
             Vector<T> result)
         {
-            MatrixChecks.CheckDimensions(this, rightFactor, transpose, result);
+            ThrowHelper.CheckProductDimensions(this, rightFactor, transpose, result);
 
             // The result vector is used as the accumulator when it is dense. Otherwise left is
             // converted to dense. In both cases the leftFactor * left term starts in denseLeft.
@@ -1114,7 +1114,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 throw new ArgumentNullException("matrix");
 
             int rowCount, columnCount;
-            MatrixChecks.CheckDimensions(side, this, leftOperation, matrix, rightOperation, out rowCount, out columnCount);
+            ThrowHelper.CheckProductDimensions(side, this, leftOperation, matrix, rightOperation, out rowCount, out columnCount);
 
             if (matrix.IsSparse)
             {
@@ -1351,10 +1351,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 throw new ArgumentNullException("matrix");
 
             if (RowCount != matrix.RowCount)
-                throw MatrixChecks.RowCountMismatch("matrix");
+                throw ThrowHelper.RowCountMismatch("matrix");
 
             if (ColumnCount != matrix.ColumnCount)
-                throw MatrixChecks.ColumnCountMismatch("matrix");
+                throw ThrowHelper.ColumnCountMismatch("matrix");
 
             for (int column = 0; column < ColumnCount; column++)
             {
@@ -1383,10 +1383,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 throw new ArgumentNullException("matrix");
 
             if (RowCount != matrix.RowCount)
-                throw MatrixChecks.RowCountMismatch("matrix");
+                throw ThrowHelper.RowCountMismatch("matrix");
 
             if (ColumnCount != matrix.ColumnCount)
-                throw MatrixChecks.ColumnCountMismatch("matrix");
+                throw ThrowHelper.ColumnCountMismatch("matrix");
 
             var sparse = matrix as SparseCompressedColumnMatrix<T>;
             if (sparse is null)
@@ -1574,7 +1574,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override T[] ToArray(MatrixElementOrder elementOrder)
         {
             // Dense output holds RowCount * ColumnCount elements. Positions not stored stay zero.
-            T[] result = ArrayHelper.Create<T>(ColumnCount * RowCount);
+            T[] result = new T[ColumnCount * RowCount];
             switch (Structure)
             {
                 case MatrixStructure.General:
@@ -2068,7 +2068,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                     T norm3 = Operations<T>.Zero;
                     // The infinity norm needs per-row sums. They are accumulated across all
                     // columns before the maximum is taken.
-                    T[] sum = ArrayHelper.Create<T>(RowCount);
+                    T[] sum = new T[RowCount];
                     for (int column = 0; column < ColumnCount; column++)
                     {
                         int start = pointerB[column];
@@ -2161,7 +2161,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
         public override Matrix<T> CopyTo(Matrix<T> destination, TransposeOperation operation)
         {
-            MatrixChecks.CheckDimensions(this, null, destination, "destination", operation);
+            ThrowHelper.CheckDimensionsAdd(this, operation, TransposeOperation.None, destination);
 
             // Without a transpose each source column is copied into the matching destination
             // column. With a transpose the same source columns go into destination rows.
@@ -2266,7 +2266,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             {
                 int newSize = 1 + (int)(1.5 * nonzeroCount);
                 Array.Resize(ref rows, newSize);
-                ArrayHelper.Resize<T>(ref values, newSize);
+                Array.Resize(ref values, newSize);
 
                 // Columns after the current one are re-parked at the new end. Columns up to the
                 // current one keep their positions.
@@ -2478,7 +2478,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                     rows[i] = permutation[rows[i]];
                 }
 
-                IndexSearch.SortByKeys<T>(rows, values, start, end - start);
+                DV.BB<T>(rows, values, start, end - start);
             }
 
             return this;
@@ -2642,7 +2642,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
         public override Vector<T> SolveInto(TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
         {
-            base.ThrowIfNotSquare();
+            base.YF();
             LinearOperator<T>.YF(rightHandSide, "rightHandSide");
             if (RowCount != rightHandSide.Length)
                 throw new DimensionMismatchException(DimensionType.Length, "rightHandSide", DimensionType.Row);
@@ -2680,10 +2680,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
         public override Matrix<T> SolveInto(TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
         {
-            base.ThrowIfNotSquare();
+            base.YF();
             LinearOperator<T>.YF(rightHandSide, "rightHandSide");
             if (RowCount != rightHandSide.RowCount)
-                throw MatrixChecks.RowCountMismatch("rightHandSide");
+                throw ThrowHelper.RowCountMismatch("rightHandSide");
 
             switch (Structure)
             {
@@ -3133,7 +3133,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (values is null)
                 throw new ArgumentNullException("values");
             if (values.ColumnCount != ColumnCount)
-                throw MatrixChecks.ColumnCountMismatch("values");
+                throw ThrowHelper.ColumnCountMismatch("values");
 
             int oldRowCount = RowCount;
             ((IResizableMatrix<T>)this).Resize(RowCount + values.RowCount, ColumnCount);
@@ -3149,7 +3149,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (values is null)
                 throw new ArgumentNullException("values");
             if (values.RowCount != RowCount)
-                throw MatrixChecks.RowCountMismatch("values");
+                throw ThrowHelper.RowCountMismatch("values");
 
             int oldColumnCount = ColumnCount;
             int newColumnCount = ColumnCount + values.ColumnCount;
@@ -3227,7 +3227,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (matrix is null)
                 throw new ArgumentNullException("values");
             if (matrix.ColumnCount != ColumnCount)
-                throw MatrixChecks.RowCountMismatch("values");
+                throw ThrowHelper.RowCountMismatch("values");
 
             if (matrix.RowCount == 0)
                 return;
@@ -3270,7 +3270,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (values is null)
                 throw new ArgumentNullException("values");
             if (values.RowCount != RowCount)
-                throw MatrixChecks.RowCountMismatch("values");
+                throw ThrowHelper.RowCountMismatch("values");
 
             if (values.ColumnCount == 0)
                 return;
@@ -3314,7 +3314,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             else
             {
                 if (values.ColumnCount != ColumnCount)
-                    throw MatrixChecks.RowCountMismatch("values");
+                    throw ThrowHelper.RowCountMismatch("values");
 
                 // A count of zero means the new rows are inserted without deleting any.
                 if (count == 0)
@@ -3340,7 +3340,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             else
             {
                 if (values.RowCount != RowCount)
-                    throw MatrixChecks.ColumnCountMismatch("values");
+                    throw ThrowHelper.ColumnCountMismatch("values");
 
                 if (count == 0)
                 {
@@ -3428,7 +3428,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // Restores ascending row order in each column after operations that write rows out of
             // order, which binary search needs.
             for (int column = 0; column < ColumnCount; column++)
-                IndexSearch.SortByKeys<T>(rows, values, pointerB[column], pointerE[column] - pointerB[column]);
+                DV.BB<T>(rows, values, pointerB[column], pointerE[column] - pointerB[column]);
         }
 
         /// <summary>
@@ -3473,7 +3473,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             public override T GetValue(int index)
             {
                 int position;
-                if (IndexSearch.TryFindIndex(matrix.rows, matrix.pointerB[column], matrix.pointerE[column] - matrix.pointerB[column], index, out position))
+                if (DV.O(matrix.rows, matrix.pointerB[column], matrix.pointerE[column] - matrix.pointerB[column], index, out position))
                     return matrix.values[position];
                 else
                     return Operations<T>.Zero;
@@ -3487,7 +3487,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             internal void DivideValue(int index, T divisor)
             {
                 int position;
-                if (IndexSearch.TryFindIndex(matrix.rows, matrix.pointerB[column], matrix.pointerE[column] - matrix.pointerB[column], index, out position))
+                if (DV.O(matrix.rows, matrix.pointerB[column], matrix.pointerE[column] - matrix.pointerB[column], index, out position))
                     matrix.values[position] = Operations<T>.Divide.Invoke(matrix.values[position], divisor);
                 else if (Operations<T>.IsZero(divisor))
                     matrix.InsertEntry(default(T), index, column, position);
@@ -3586,7 +3586,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                         rows[i] = permutation[rows[i]];
                 }
                 // A permutation breaks the ascending row order, so the column is resorted.
-                IndexSearch.SortByKeys<T>(rows, matrix.values, start, end - start);
+                DV.BB<T>(rows, matrix.values, start, end - start);
             }
 
             public override Vector<T> MultiplyInPlace(T factor)

@@ -506,7 +506,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         {
             // The determinant is defined only for square matrices, so the check runs before any
             // factorization work.
-            RequireSquareMatrix();
+            YF();
 
             // Use an LU factorization to compute the determinant of the matrix
             LUDecomposition<T> factorization = LUDecompositionFactory<T>.Default.Create(this, false);
@@ -550,7 +550,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (otherSparseMatrix == null || !(result == null || result is SparseMatrix<T>))
                 return base.AddScaledAsLeftCore(leftOperation, factor, other, rightOperation, result);
 
-            MatrixUtil.CheckDimensions(this, leftOperation, rightOperation, other);
+            ThrowHelper.CheckDimensionsAdd(this, leftOperation, rightOperation, other);
 
             SparseMatrix<T> sparseMatrix;
             // Conjugate is treated the same as NoTranspose here, so no conjugation is applied to
@@ -607,9 +607,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 return SparseMatrix<T>.ComponentwiseMultiply(sparseArgument, (Matrix<T>)sparseMatrix);
 
             if (matrix.RowCount != sparseMatrix.RowCount)
-                throw MatrixUtil.RowCountMismatch("matrix", "sparseMatrix{T}");
+                throw ThrowHelper.RowCountMismatch("matrix", "sparseMatrix{T}");
             if (matrix.ColumnCount != sparseMatrix.ColumnCount)
-                throw MatrixUtil.ColumnCountMismatch("matrix", "sparseMatrix{T}");
+                throw ThrowHelper.ColumnCountMismatch("matrix", "sparseMatrix{T}");
 
             // The result keeps the sparsity pattern and structure of the sparse operand. Products
             // that come out as zero may still take up stored entries.

@@ -848,7 +848,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 this.MakeDense();
 
                 CoreImplementations<T>.LinearAlgebra.MultiplyAndAddInPlace(Length, factor,
-                    rvec.Storage, this.storedValues);
+                    rvec.Storage, new ArraySlice<T>(this.storedValues));
 
                 return this;
             }
@@ -915,7 +915,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		public override Vector<T> MultiplyInPlace(T factor)
 		{
 			if (Length > 0)
-			    CoreImplementations<T>.LinearAlgebra.MultiplyInPlace(storedCount, factor, storedValues);
+			    CoreImplementations<T>.LinearAlgebra.MultiplyInPlace(storedCount, factor, new ArraySlice<T>(storedValues));
 
 			return this;
 		}
@@ -983,9 +983,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			switch (order)
 			{
 				case 1:
-					return CoreImplementations<T>.LinearAlgebra.OneNorm(storedCount, storedValues);
+					return CoreImplementations<T>.LinearAlgebra.OneNorm(storedCount, new ArraySlice<T>(storedValues));
 				case 2:
-					return CoreImplementations<T>.LinearAlgebra.TwoNorm(storedCount, storedValues);
+					return CoreImplementations<T>.LinearAlgebra.TwoNorm(storedCount, new ArraySlice<T>(storedValues));
 			}
 
 			var s = Operations<T>.Zero;
@@ -1064,7 +1064,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			if (storedCount == 0)
 			    return 0;
 
-			return storedIndexes[CoreImplementations<T>.LinearAlgebra.AbsoluteMaxIndex(storedCount, storedValues)];
+			return storedIndexes[CoreImplementations<T>.LinearAlgebra.AbsoluteMaxIndex(storedCount, new ArraySlice<T>(storedValues))];
 		}
 
 		/// <summary>

@@ -1097,7 +1097,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra {
     #region Methods: Left Multiplication App
     
     protected override Vector<T> MultiplyAsLeftCore(TransposeOperation transpose, Vector<T> right, Vector<T> result) {
-      DimensionCheck.CheckMultiplyDimensions(this, right, transpose, result);
+      ThrowHelper.CheckProductDimensions(this, right, transpose, result);
 
       DenseVector<T> denseRight = right.AsDenseVector();
 
@@ -1115,7 +1115,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra {
     protected internal override Vector<T> MultiplyAndAddAsLeftFactorCore(T leftFactor, Vector<T> left,
       T productFactor, TransposeOperation transpose, Vector<T> rightFactor, Vector<T> result) {
 
-      DimensionCheck.CheckMultiplyDimensions(this, rightFactor, transpose, result);
+      ThrowHelper.CheckProductDimensions(this, rightFactor, transpose, result);
 
       DenseVector<T> denseRight = rightFactor.AsDenseVector();
       

@@ -417,11 +417,11 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         {
             get { return Attributes.IsUnitDiagonal; }
         }
-        public override bool IsUpperTriangular { get { return LinearAlgebraHelper.IsUpperTriangle(Attributes); } }
+        public override bool IsUpperTriangular { get { return (Attributes.Triangle == MatrixTriangle.Upper); } }
         /// <summary>
         /// Every triangular matrix is exactly one of upper or lower.
         /// </summary>
-        public override bool IsLowerTriangular { get { return !LinearAlgebraHelper.IsUpperTriangle(Attributes); } }
+        public override bool IsLowerTriangular { get { return !(Attributes.Triangle == MatrixTriangle.Upper); } }
 
         public override bool IsSparse
         {
@@ -753,7 +753,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // The right-hand side is copied into the result, so the caller's vector is never
             // modified by the in-place solve.
             result = rightHandSide.CopyToOrClone(result, CloningMethod.AllElementsWritable);
-            result.Index = LinearAlgebraHelper.IsTransposed(operation) ? ColumnIndex : RowIndex;
+            result.Index = operation.IsTransposed() ? ColumnIndex : RowIndex;
             var denseResult = result.AsDenseVector();
             MatrixTriangle tri = TriangleMode;
             if (Attributes.IsTransposed)
@@ -780,7 +780,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (IsSingular()) throw new MatrixSingularException();
 
             result = rightHandSide.CopyToOrClone(result, CloningMethod.AllElementsWritable);
-            result.RowIndex = LinearAlgebraHelper.IsTransposed(operation) ? ColumnIndex : RowIndex;
+            result.RowIndex = operation.IsTransposed() ? ColumnIndex : RowIndex;
             result.ColumnIndex = rightHandSide.ColumnIndex;
             var denseResult = result.AsDenseMatrix();
             MatrixTriangle tri = TriangleMode;
@@ -817,7 +817,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 {
                     // A single-element request on the unit diagonal is just the constant one.
                     if (length == 1) return new ConstantVector<T>(1, Operations<T>.One);
-                    return new UnitBandVector<T>(length, 0, length - 1, UnitElementPosition.First, storage.Values,
+                    return new UnitBandVector<T>(length, 0, length - 1, UnitPosition.Start, storage.Values,
                         storage.Offset + index + storage.LeadingDimension * (1 + start),
                         storage.LeadingDimension * stride, true);
                 }
@@ -836,7 +836,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 // diagonal. The diagonal itself is supplied by UnitBandVector as its first
                 // element.
                 offset += storage.LeadingDimension;
-                return new UnitBandVector<T>(length, lowerIndex, upperIndex, UnitElementPosition.First,
+                return new UnitBandVector<T>(length, lowerIndex, upperIndex, UnitPosition.Start,
                     storage.Values, offset, valueStride, true);
             }
             return new BandVector<T>(length, lowerIndex, upperIndex, storage.Values, offset, valueStride, true);
@@ -854,7 +854,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 if (Attributes.IsUnitDiagonal && index == end)
                 {
                     if (length == 1) return new ConstantVector<T>(1, Operations<T>.One);
-                    return new UnitBandVector<T>(length, 0, length - 1, UnitElementPosition.Last, storage.Values,
+                    return new UnitBandVector<T>(length, 0, length - 1, UnitPosition.End, storage.Values,
                         storage.Offset + index + start * storage.LeadingDimension,
                         storage.LeadingDimension * stride, true);
                 }
@@ -867,7 +867,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             int offset = storage.Offset + index + storage.LeadingDimension * start;
             int valueStride = storage.LeadingDimension * stride;
             if (Attributes.IsUnitDiagonal)
-                return new UnitBandVector<T>(length, 0, upperIndex, UnitElementPosition.Last,
+                return new UnitBandVector<T>(length, 0, upperIndex, UnitPosition.End,
                     storage.Values, offset, valueStride, true);
             return new BandVector<T>(length, 0, upperIndex, storage.Values, offset, valueStride, true);
         }
@@ -882,7 +882,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 if (Attributes.IsUnitDiagonal && index == start)
                 {
                     if (length == 1) return new ConstantVector<T>(1, Operations<T>.One);
-                    return new UnitBandVector<T>(length, 0, length - 1, UnitElementPosition.First, storage.Values,
+                    return new UnitBandVector<T>(length, 0, length - 1, UnitPosition.Start, storage.Values,
                         storage.Offset + (1 + start) + index * storage.LeadingDimension, stride, true);
                 }
                 return Vector<T>.Create(length, storage.Values,
@@ -896,7 +896,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             {
                 // With a unit diagonal, the read skips one element past the diagonal.
                 offset += valueStride;
-                return new UnitBandVector<T>(length, lowerIndex, upperIndex, UnitElementPosition.First,
+                return new UnitBandVector<T>(length, lowerIndex, upperIndex, UnitPosition.Start,
                     storage.Values, offset, valueStride, true);
             }
             return new BandVector<T>(length, lowerIndex, upperIndex, storage.Values, offset, valueStride, true);
@@ -912,7 +912,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 if (Attributes.IsUnitDiagonal && index == end)
                 {
                     if (length == 1) return new ConstantVector<T>(1, Operations<T>.One);
-                    return new UnitBandVector<T>(length, 0, length - 1, UnitElementPosition.Last, storage.Values,
+                    return new UnitBandVector<T>(length, 0, length - 1, UnitPosition.End, storage.Values,
                         storage.Offset + start + index * storage.LeadingDimension, stride, true);
                 }
                 return Vector<T>.Create(length, storage.Values,
@@ -922,7 +922,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             int offset = storage.Offset + start + index * storage.LeadingDimension;
             int valueStride = stride;
             if (Attributes.IsUnitDiagonal)
-                return new UnitBandVector<T>(length, 0, upperIndex, UnitElementPosition.Last,
+                return new UnitBandVector<T>(length, 0, upperIndex, UnitPosition.End,
                     storage.Values, offset, valueStride, true);
             return new BandVector<T>(length, 0, upperIndex, storage.Values, offset, valueStride, true);
         }

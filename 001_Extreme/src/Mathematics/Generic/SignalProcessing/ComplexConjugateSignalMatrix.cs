@@ -146,12 +146,12 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
 
             if (RowCount != matrix.RowCount)
             {
-                throw Exceptions.ArgumentDimensions("matrix");
+                throw ThrowHelper.RowCountMismatch("matrix");
             }
 
             if (ColumnCount != matrix.ColumnCount)
             {
-                throw Exceptions.ArgumentDimensions("matrix");
+                throw ThrowHelper.ColumnCountMismatch("matrix");
             }
 
             for (int i = 0; i < RowCount; i++)
