@@ -18,7 +18,7 @@ namespace Extreme.Mathematics.Generic
     /// something faster.
     /// </remarks>
     [Serializable]
-    public abstract partial class Vector<T> : IEnumerable<T>, IPermutable, IEquatable<Vector<T>>, IFormattable
+    public abstract partial class Vector<T> : IEnumerable<T>, IPermutable, IEquatable<Vector<T>>, IFormattable, IVector
     {
         private int length;
         private ArrayAttributes attributes = ArrayAttributes.Default;
@@ -167,6 +167,25 @@ namespace Extreme.Mathematics.Generic
         }
 
         /// <summary>
+        /// The length of a vector that may be <c>null</c>, for constructors that check the vector
+        /// in their body.
+        /// </summary>
+        internal static int GetLength(Vector<T> vector)
+        {
+            return ReferenceEquals(vector, null) ? 0 : vector.Length;
+        }
+
+        /// <summary>
+        /// The array as a vector that uses it for storage; <c>null</c> gives <c>null</c>.
+        /// </summary>
+        public static explicit operator Vector<T>(T[] values)
+        {
+            if (values == null)
+                return null;
+            return Create(values, true);
+        }
+
+        /// <summary>
         /// The exception for a destination vector or array that is too short for the elements.
         /// </summary>
         internal static Exception CreateTooShortException(string name)
@@ -191,6 +210,43 @@ namespace Extreme.Mathematics.Generic
         {
             get { return length; }
             internal set { length = value; }
+        }
+
+        /// <summary>
+        /// The name of the vector, or <c>null</c>.
+        /// </summary>
+        public string Name { get; set; }
+
+        /// <summary>
+        /// The format string for the elements, or <c>null</c>.
+        /// </summary>
+        public string FormatString { get; set; }
+
+        /// <summary>
+        /// The vector with elements of type <typeparamref name="U"/>: the vector itself when its
+        /// elements have that type, otherwise a copy with each element converted.
+        /// </summary>
+        public Vector<U> As<U>()
+        {
+            var same = this as Vector<U>;
+            if (!ReferenceEquals(same, null))
+                return same;
+            var result = Vector<U>.Create(length);
+            for (int i = 0; i < length; i++)
+                result.SetValue((U)Convert.ChangeType(GetValue(i), typeof(U), System.Globalization.CultureInfo.InvariantCulture), i);
+            result.Name = Name;
+            result.vectorIndex = vectorIndex;
+            return result;
+        }
+
+        object IVector.GetValue(int index)
+        {
+            return GetValue(index);
+        }
+
+        IVector IVector.GetValues(int startIndex, int endIndex, int stride)
+        {
+            return GetSubvector(startIndex, endIndex, stride, Intent.ReadOnly);
         }
 
         /// <summary>
@@ -597,6 +653,31 @@ namespace Extreme.Mathematics.Generic
             for (int i = 0; i < length; i++)
                 result = Operations<T>.Add(result, Operations<T>.ConjugateMultiply(GetValue(i), vector.GetValue(i)));
             return result;
+        }
+
+        /// <summary>
+        /// The sum of the squared moduli of the elements.
+        /// </summary>
+        public T NormSquared()
+        {
+            T sum = Operations<T>.Zero;
+            for (int i = 0; i < length; i++)
+            {
+                T value = GetValue(i);
+                sum = Operations<T>.Add(sum, Operations<T>.ConjugateMultiply(value, value));
+            }
+            return sum;
+        }
+
+        /// <summary>
+        /// The product of the elements.
+        /// </summary>
+        public T Product()
+        {
+            T product = Operations<T>.One;
+            for (int i = 0; i < length; i++)
+                product = Operations<T>.Multiply(product, GetValue(i));
+            return product;
         }
 
         public T Norm()
