@@ -651,7 +651,7 @@ namespace Extreme
             int ldvr = vr.LeadingDimension;
             // The magnitude function is built once into a cached delegate and reused on later
             // calls.
-            if (ahe == null) ahe = new System.Func<VEC, double>(UB);
+            if (ahe == null) ahe = new System.Func<VEC, double>(Cabs1);
             System.Func<VEC, double> cabs1 = ahe;
             Collections.Array1D<VEC> column;
             Collections.ArraySlice<VEC> row;

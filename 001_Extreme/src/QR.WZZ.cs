@@ -57,7 +57,7 @@ namespace Extreme
 			Array1D<int> isave = new Array1D<int>(3);
 			int lda = a.LeadingDimension;
 			if (ahd == null)
-				ahd = TB;
+				ahd = Cabs1;
 			Func<DoubleComplex, double> cabs1 = ahd;
 
 			// Test the input parameters.

@@ -6,6 +6,7 @@ namespace Extreme
 
 	using Extreme.Collections;
 	using Extreme.Mathematics;
+	using static Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack;
 
 	internal partial class RQ
 	{
@@ -22,7 +23,7 @@ namespace Extreme
 			var leadingDimension = matrix.LeadingDimension;
 
 			if (ahf == null)
-				ahf = VB;
+				ahf = Cabs1;
 			var absoluteValue = ahf;
 			var upper = triangle == MatrixTriangle.Upper;
 			var oneNorm = norm == MatrixNorm.OneNorm || norm == MatrixNorm.OneNorm;
@@ -144,7 +145,7 @@ namespace Extreme
 			var leadingDimension = matrix.LeadingDimension;
 
 			if (ahg == null)
-				ahg = WB;
+				ahg = Cabs1;
 			var absoluteValue = ahg;
 			var upper = triangle == MatrixTriangle.Upper;
 			var oneNorm = norm == MatrixNorm.OneNorm || norm == MatrixNorm.OneNorm;
@@ -329,7 +330,7 @@ namespace Extreme
 				// entry. It is overwritten for the apply and restored right after, so the caller's
 				// factor comes back intact.
 				matrix[index, index] = DoubleComplex.One;
-				O(side, rowCount, columnCount, matrix.ColumnFrom(index, index), factor, target.From(rowOffset, columnOffset), work);
+				ZLARF(side, rowCount, columnCount, matrix.ColumnFrom(index, index), factor, target.From(rowOffset, columnOffset), work);
 				matrix[index, index] = diagonalElement;
 			}
 		}
@@ -596,7 +597,7 @@ namespace Extreme
 					matrix[index, index] = DoubleComplex.One;
 					// The unit leading element is written into the diagonal before the apply. That
 					// slot is then overwritten at the end of the step.
-					O(MatrixOperationSide.Left, rows - index, columns - index - 1, matrix.ColumnFrom(index, index), tau[index], matrix.From(index, index + 1), work);
+					ZLARF(MatrixOperationSide.Left, rows - index, columns - index - 1, matrix.ColumnFrom(index, index), tau[index], matrix.From(index, index + 1), work);
 				}
 				if (index + 1 < rows)
 					CoreLinearAlgebra.MultiplyInPlace(rows - index - 1, -tau[index], matrix.ColumnFrom(index + 1, index));

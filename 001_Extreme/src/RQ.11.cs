@@ -396,7 +396,7 @@ namespace Extreme
                         // The implicit unit leading element of the vector is stored before the
                         // reflector is applied; the diagonal is overwritten below anyway.
                         a[i, i] = DoubleComplex.One;
-                        O(MatrixOperationSide.Right, m - i - 1, n - i, a.RowFrom(i, i), DoubleComplex.Conjugate(tau[i]), a.From(i + 1, i), work);
+                        ZLARF(MatrixOperationSide.Right, m - i - 1, n - i, a.RowFrom(i, i), DoubleComplex.Conjugate(tau[i]), a.From(i + 1, i), work);
                     }
 
                     // Scaling by -tau turns the stored vector into the trailing part of row i of
@@ -939,7 +939,7 @@ namespace Extreme
                 // leading 1 is written there temporarily.
                 aii = a[i, i];
                 a[i, i] = DoubleComplex.One;
-                O(side, mi, ni, a.RowFrom(i, i), taui, c.From(ic, jc), work);
+                ZLARF(side, mi, ni, a.RowFrom(i, i), taui, c.From(ic, jc), work);
                 a[i, i] = aii;
 
                 if (i + 1 < nq)

@@ -134,7 +134,7 @@ namespace Extreme
             DoubleComplex r;
             // abs1 is stored in a shared field the first time it is needed and is reused on later
             // calls.
-            if (agv == null) agv = LB;
+            if (agv == null) agv = Cabs1;
             var abs1 = agv;
             if (upper)
             {

@@ -79,7 +79,7 @@ namespace Extreme
             for (j = ku + 1; j < Math.Min(kv + 1, n); j++)
             {
                 Array1D<DoubleComplex> colJ = ab.Column(j);
-                ArrayFunctions.Fill<DoubleComplex>(kl - (kv - j) - 1, DoubleComplex.Zero, colJ.From(kv - j + 1));
+                BlasKernels<DoubleComplex>.Fill(kl - (kv - j) - 1, DoubleComplex.Zero, colJ.From(kv - j + 1));
             }
             //
             //     JU is the index of the last column affected by the current
@@ -94,7 +94,7 @@ namespace Extreme
                 //
                 if (j + kv + 2 <= n)
                 {
-                    ArrayFunctions.Fill<DoubleComplex>(kl, DoubleComplex.Zero, ab.Column(j + kv + 1));
+                    BlasKernels<DoubleComplex>.Fill(kl, DoubleComplex.Zero, ab.Column(j + kv + 1));
                 }
                 //
                 //        Find pivot and test for singularity. KM is the number of

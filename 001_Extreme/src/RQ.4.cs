@@ -407,7 +407,7 @@ namespace Extreme
             // The cached absolute-value function is created lazily on first use and reused after
             // that.
             if (agw == null)
-                agw = MB;
+                agw = Cabs1;
             Func<DoubleComplex, double> cabs1 = agw;
 
             info = 0;

@@ -92,7 +92,7 @@ namespace Extreme
             //     Determine the block size for this environment
             //
 
-            nb = ILAENV(1, "ZGBTRF", " ", m, n, kl, ku);
+            nb = Z(1, "ZGBTRF", " ", m, n, kl, ku);
             nb = Math.Min(nb, 64);
             // Blocking pays off only when a block fits within the subdiagonal band; otherwise the
             // unblocked routine is used.
@@ -116,7 +116,7 @@ namespace Extreme
                 {
                     // Only the strict upper triangle of work13 must be zero; the lower part is
                     // overwritten per block.
-                    ArrayFunctions.Fill<DoubleComplex>(j, DoubleComplex.Zero, work13.Column(j));
+                    BlasKernels<DoubleComplex>.Fill(j, DoubleComplex.Zero, work13.Column(j));
                 }
                 //
                 //        Zero the subdiagonal elements of the work array WORK31
@@ -124,7 +124,7 @@ namespace Extreme
                 for (j = 0; j < nb; j++)
                 {
                     workColumn = work31.Column(j);
-                    ArrayFunctions.Fill<DoubleComplex>(nb - j - 1, DoubleComplex.Zero, workColumn.From(j + 1));
+                    BlasKernels<DoubleComplex>.Fill(nb - j - 1, DoubleComplex.Zero, workColumn.From(j + 1));
                 }
                 //
                 //        Set fill-in elements in columns KU+2 to KV to zero
@@ -132,7 +132,7 @@ namespace Extreme
                 for (j = ku + 1; j < Math.Min(kv + 1, n); j++)
                 {
                     colJ = ab.Column(j);
-                    ArrayFunctions.Fill<DoubleComplex>(kl - (kv - j) - 1, DoubleComplex.Zero, colJ.From(kv - j + 1));
+                    BlasKernels<DoubleComplex>.Fill(kl - (kv - j) - 1, DoubleComplex.Zero, colJ.From(kv - j + 1));
                 }
 
                 //
@@ -160,7 +160,7 @@ namespace Extreme
                         //
                         if (jj + kv + 2 <= n)
                         {
-                            ArrayFunctions.Fill<DoubleComplex>(kl, DoubleComplex.Zero, ab.Column(jj + kv + 1));
+                            BlasKernels<DoubleComplex>.Fill(kl, DoubleComplex.Zero, ab.Column(jj + kv + 1));
                         }
                         //
                         //              Find pivot and test for singularity. KM is the number of
@@ -229,7 +229,7 @@ namespace Extreme
                         //
                         j2 = Math.Min(ju - j, kv + 1) - jb;
                         j3 = Math.Max(0, ju - j - kv - 1);
-                        ZLASWP(j2, ab.From(kv - jb + 1, j + jb, ldab - 1), 1, jb, ipiv.From(j), 1);
+                        BO<DoubleComplex>.O(j2, ab.From(kv - jb + 1, j + jb, ldab - 1), 1, jb, ipiv.From(j), 1);
                         //
                         //              Adjust the pivot indices
                         //

@@ -40,7 +40,7 @@ namespace Extreme
 			Array1D<DoubleComplex> column;
 			int lda = a.LeadingDimension;
 			if(absoluteValue == null)
-				absoluteValue = new Func<DoubleComplex, double>(RB);
+				absoluteValue = new Func<DoubleComplex, double>(Cabs1);
 			Func<DoubleComplex, double> abs1;
 			abs1 = absoluteValue;
 			info = 0;

@@ -241,7 +241,7 @@ namespace Extreme
             int leadingDimension = matrix.LeadingDimension;
             // The absolute-value delegate is created once and cached in a shared field.
             if (ahc == null)
-                ahc = new Func<DoubleComplex, double>(SB);
+                ahc = new Func<DoubleComplex, double>(Cabs1);
             Func<DoubleComplex, double> abs1 = ahc;
             //
             // Test the input parameters.

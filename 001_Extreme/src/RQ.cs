@@ -5,6 +5,7 @@ using Extreme.Mathematics;
 using Extreme.Mathematics.Generic;
 using Extreme.Mathematics.LinearAlgebra;
 using Extreme.Mathematics.LinearAlgebra.Implementation;
+using static Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack;
 
 namespace Extreme
 {
@@ -86,7 +87,7 @@ namespace Extreme
 
             if (ags == null)
             {
-                ags = new Func<DoubleComplex, double>(IB);
+                ags = new Func<DoubleComplex, double>(Cabs1);
             }
             Func<DoubleComplex, double> cabs1 = ags;
 
@@ -507,7 +508,7 @@ namespace Extreme
 
             if (agt == null)
             {
-                agt = new Func<DoubleComplex, double>(JB);
+                agt = new Func<DoubleComplex, double>(Cabs1);
             }
             Func<DoubleComplex, double> cabs1 = agt;
 
@@ -714,9 +715,9 @@ namespace Extreme
                     // reflector and reducing back to Hessenberg form.
                     O(MatrixTriangle.Lower, jw - 2, jw - 2, DoubleComplex.Zero, DoubleComplex.Zero, t.From(2, 0));
 
-                    O(MatrixOperationSide.Left, ns, jw, (ArraySlice<DoubleComplex>)work, DoubleComplex.Conjugate(tau), t, work.From(jw));
-                    O(MatrixOperationSide.Right, ns, ns, (ArraySlice<DoubleComplex>)work, tau, t, work.From(jw));
-                    O(MatrixOperationSide.Right, jw, ns, (ArraySlice<DoubleComplex>)work, tau, v, work.From(jw));
+                    ZLARF(MatrixOperationSide.Left, ns, jw, (ArraySlice<DoubleComplex>)work, DoubleComplex.Conjugate(tau), t, work.From(jw));
+                    ZLARF(MatrixOperationSide.Right, ns, ns, (ArraySlice<DoubleComplex>)work, tau, t, work.From(jw));
+                    ZLARF(MatrixOperationSide.Right, jw, ns, (ArraySlice<DoubleComplex>)work, tau, v, work.From(jw));
                     O(jw, 1, ns, t, work, work.From(jw), lwork - jw, out info);
                 }
 
