@@ -25,13 +25,13 @@ namespace Extreme {
                         // A NaN entry always replaces the running maximum (assuming O tests for
                         // NaN), so a NaN anywhere makes the norm NaN instead of being lost behind
                         // the strict less-than.
-                        if (Operations<A>.LessThan.Invoke(value, sum) || BO<A>.O(sum)) value = sum;
+                        if (Operations<A>.LessThan.Invoke(value, sum) || Operations<A>.IsNaN(sum)) value = sum;
                     }
                 } else for (j = 0; j < n; ++j) {
                     column = a.Column(j);
                     for (i = j; i < n; ++i) {
                         sum = Complex<A>.Abs(column[i]);
-                        if (Operations<A>.LessThan.Invoke(value, sum) || BO<A>.O(sum)) value = sum;
+                        if (Operations<A>.LessThan.Invoke(value, sum) || Operations<A>.IsNaN(sum)) value = sum;
                     }
                 }
             } else if (norm == MatrixNorm.InfinityNorm || norm == MatrixNorm.OneNorm) {
@@ -57,7 +57,7 @@ namespace Extreme {
                     }
                     for (i = 0; i < n; ++i) {
                         sum = work[i];
-                        if (Operations<A>.LessThan.Invoke(value, sum) || BO<A>.O(sum)) value = sum;
+                        if (Operations<A>.LessThan.Invoke(value, sum) || Operations<A>.IsNaN(sum)) value = sum;
                     }
                 } else {
                     // The lower case clears work itself, because work[j] collects contributions
@@ -76,7 +76,7 @@ namespace Extreme {
                             sum = Operations<A>.Add.Invoke(sum, absValue);
                             work[i] = Operations<A>.Add.Invoke(work[i], absValue);
                         }
-                        if (Operations<A>.LessThan.Invoke(value, sum) || BO<A>.O(sum)) value = sum;
+                        if (Operations<A>.LessThan.Invoke(value, sum) || Operations<A>.IsNaN(sum)) value = sum;
                     }
                 }
             } else if (norm == MatrixNorm.Frobenius || norm == default(MatrixNorm)) {
@@ -131,18 +131,18 @@ namespace Extreme {
                     column = a.Column(j);
                     for (i = 0; i < j; ++i) {
                         sum = Complex<A>.Abs(column[i]);
-                        if (Operations<A>.LessThan.Invoke(value, sum) || BO<A>.O(sum)) value = sum;
+                        if (Operations<A>.LessThan.Invoke(value, sum) || Operations<A>.IsNaN(sum)) value = sum;
                     }
                     // Any imaginary part stored on the diagonal is ignored.
                     sum = Operations<A>.Abs(a[j, j].Re);
-                    if (Operations<A>.LessThan.Invoke(value, sum) || BO<A>.O(sum)) value = sum;
+                    if (Operations<A>.LessThan.Invoke(value, sum) || Operations<A>.IsNaN(sum)) value = sum;
                 } else for (j = 0; j < n; ++j) {
                     column = a.Column(j);
                     sum = Operations<A>.Abs(a[j, j].Re);
-                    if (Operations<A>.LessThan.Invoke(value, sum) || BO<A>.O(sum)) value = sum;
+                    if (Operations<A>.LessThan.Invoke(value, sum) || Operations<A>.IsNaN(sum)) value = sum;
                     for (i = j + 1; i < n; ++i) {
                         sum = Complex<A>.Abs(column[i]);
-                        if (Operations<A>.LessThan.Invoke(value, sum) || BO<A>.O(sum)) value = sum;
+                        if (Operations<A>.LessThan.Invoke(value, sum) || Operations<A>.IsNaN(sum)) value = sum;
                     }
                 }
             } else if (norm == MatrixNorm.InfinityNorm || norm == MatrixNorm.OneNorm) {
@@ -160,7 +160,7 @@ namespace Extreme {
                     }
                     for (i = 0; i < n; ++i) {
                         sum = work[i];
-                        if (Operations<A>.LessThan.Invoke(value, sum) || BO<A>.O(sum)) value = sum;
+                        if (Operations<A>.LessThan.Invoke(value, sum) || Operations<A>.IsNaN(sum)) value = sum;
                     }
                 } else {
                     QQ.O<A>(n, Operations<A>.Zero, work);
@@ -173,7 +173,7 @@ namespace Extreme {
                             sum = Operations<A>.Add.Invoke(sum, absValue);
                             work[i] = Operations<A>.Add.Invoke(work[i], absValue);
                         }
-                        if (Operations<A>.LessThan.Invoke(value, sum) || BO<A>.O(sum)) value = sum;
+                        if (Operations<A>.LessThan.Invoke(value, sum) || Operations<A>.IsNaN(sum)) value = sum;
                     }
                 }
             } else if (norm == MatrixNorm.Frobenius || norm == default(MatrixNorm)) {

@@ -302,7 +302,7 @@ namespace Extreme
             // that the later products keep their accuracy.
             for (i = 0; i < k; i++)
             {
-                dsigma[i] = Operations<A>.Subtract.Invoke(V(dsigma[i], dsigma[i]), dsigma[i]);
+                dsigma[i] = Operations<A>.Subtract.Invoke(Add(dsigma[i], dsigma[i]), dsigma[i]);
             }
             iwk1 = 0;
             iwk2 = iwk1 + k;
@@ -375,12 +375,12 @@ namespace Extreme
                 for (i = 0; i < j; i++)
                 {
                     work[i] = Operations<A>.Divide.Invoke(Operations<A>.Divide.Invoke(z[i],
-                        Operations<A>.Subtract.Invoke(V(dsigma[i], dsigj), diflj)), Operations<A>.Add.Invoke(dsigma[i], dj));
+                        Operations<A>.Subtract.Invoke(Add(dsigma[i], dsigj), diflj)), Operations<A>.Add.Invoke(dsigma[i], dj));
                 }
                 for (i = j + 1; i < k; i++)
                 {
                     work[i] = Operations<A>.Divide.Invoke(Operations<A>.Divide.Invoke(z[i],
-                        Operations<A>.Add.Invoke(V(dsigma[i], dsigjp), difrj)), Operations<A>.Add.Invoke(dsigma[i], dj));
+                        Operations<A>.Add.Invoke(Add(dsigma[i], dsigjp), difrj)), Operations<A>.Add.Invoke(dsigma[i], dj));
                 }
                 temp = CoreImplementations<A>.Blas.TwoNorm(k, work);
                 work[iwk2i + j] = Operations<A>.Divide.Invoke(CoreImplementations<A>.Blas.DotProduct(k, work, vf), temp);

@@ -51,7 +51,7 @@ namespace Extreme
                                 sum = Operations<A>.Abs(col[i]);
                                 // A value for which O holds also replaces the running result, so
                                 // it is not skipped by the comparison alone.
-                                if (Operations<A>.LessThan(result, sum) || BO<A>.O(sum))
+                                if (Operations<A>.LessThan(result, sum) || Operations<A>.IsNaN(sum))
                                     result = sum;
                             }
                         }
@@ -66,7 +66,7 @@ namespace Extreme
                             for (i = 1; i < Math.Min(n - j, k + 1); i++)
                             {
                                 sum = Operations<A>.Abs(col[i]);
-                                if (Operations<A>.LessThan(result, sum) || BO<A>.O(sum))
+                                if (Operations<A>.LessThan(result, sum) || Operations<A>.IsNaN(sum))
                                     result = sum;
                             }
                         }
@@ -83,7 +83,7 @@ namespace Extreme
                             for (i = Math.Max(k - j + 1, 1) - 1; i <= k; i++)
                             {
                                 sum = Operations<A>.Abs(col[i]);
-                                if (Operations<A>.LessThan(result, sum) || BO<A>.O(sum))
+                                if (Operations<A>.LessThan(result, sum) || Operations<A>.IsNaN(sum))
                                     result = sum;
                             }
                         }
@@ -96,7 +96,7 @@ namespace Extreme
                             for (i = 0; i < Math.Min(n - j, k + 1); i++)
                             {
                                 sum = Operations<A>.Abs(col[i]);
-                                if (Operations<A>.LessThan(result, sum) || BO<A>.O(sum))
+                                if (Operations<A>.LessThan(result, sum) || Operations<A>.IsNaN(sum))
                                     result = sum;
                             }
                         }
@@ -130,7 +130,7 @@ namespace Extreme
                                 sum = Operations<A>.Add(sum, Operations<A>.Abs(col[i]));
                             }
                         }
-                        if (Operations<A>.LessThan(result, sum) || BO<A>.O(sum))
+                        if (Operations<A>.LessThan(result, sum) || Operations<A>.IsNaN(sum))
                             result = sum;
                     }
                 }
@@ -155,7 +155,7 @@ namespace Extreme
                                 sum = Operations<A>.Add(sum, Operations<A>.Abs(col[i]));
                             }
                         }
-                        if (Operations<A>.LessThan(result, sum) || BO<A>.O(sum))
+                        if (Operations<A>.LessThan(result, sum) || Operations<A>.IsNaN(sum))
                             result = sum;
                     }
                 }
@@ -229,7 +229,7 @@ namespace Extreme
                 for (i = 0; i < n; i++)
                 {
                     sum = work[i];
-                    if (Operations<A>.LessThan(result, sum) || BO<A>.O(sum))
+                    if (Operations<A>.LessThan(result, sum) || Operations<A>.IsNaN(sum))
                         result = sum;
                 }
             }

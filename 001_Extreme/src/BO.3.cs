@@ -440,8 +440,8 @@ namespace Extreme
 
             // Each error code is the negated position of the offending argument.
             if (itype == -1) info = -1;
-            else if (Operations<A>.EqualTo.Invoke(cFrom, Operations<A>.Zero) || O(cFrom)) info = -4;
-            else if (O(cTo)) info = -5;
+            else if (Operations<A>.EqualTo.Invoke(cFrom, Operations<A>.Zero) || Operations<A>.IsNaN(cFrom)) info = -4;
+            else if (Operations<A>.IsNaN(cTo)) info = -5;
             else if (m < 0) info = -6;
             else if (n < 0 || (itype == 4 && n != m) || (itype == 5 && n != m)) info = -7;
             else if (itype <= 3 && lda < Math.Max(1, m)) info = -9;
@@ -626,7 +626,7 @@ namespace Extreme
                     // Real and imaginary parts are added as separate entries, so each complex
                     // element adds its squared modulus.
                     temp1 = Operations<A>.Abs(x[ix].Re);
-                    if (Operations<A>.GreaterThan.Invoke(temp1, Operations<A>.Zero) || O(temp1))
+                    if (Operations<A>.GreaterThan.Invoke(temp1, Operations<A>.Zero) || Operations<A>.IsNaN(temp1))
                     {
                         if (Operations<A>.LessThan.Invoke(scale, temp1))
                         {
@@ -638,7 +638,7 @@ namespace Extreme
                             ssq = Operations<A>.Add.Invoke(ssq, Operations<A>.Pow(Operations<A>.Divide.Invoke(temp1, scale), 2));
                     }
                     temp1 = Operations<A>.Abs(x[ix].Im);
-                    if (Operations<A>.GreaterThan.Invoke(temp1, Operations<A>.Zero) || O(temp1))
+                    if (Operations<A>.GreaterThan.Invoke(temp1, Operations<A>.Zero) || Operations<A>.IsNaN(temp1))
                     {
                         if (Operations<A>.LessThan.Invoke(scale, temp1))
                         {
@@ -685,7 +685,7 @@ namespace Extreme
                     for (i = 0; i < m; i++)
                     {
                         temp = Complex<A>.Abs(acol[i]);
-                        if (Operations<A>.LessThan.Invoke(value, temp) || O(temp)) value = temp;
+                        if (Operations<A>.LessThan.Invoke(value, temp) || Operations<A>.IsNaN(temp)) value = temp;
                     }
                 }
             }
@@ -701,7 +701,7 @@ namespace Extreme
                     {
                         sum = Operations<A>.Add.Invoke(sum, Complex<A>.Abs(acol[i]));
                     }
-                    if (Operations<A>.LessThan.Invoke(value, sum) || O(sum))
+                    if (Operations<A>.LessThan.Invoke(value, sum) || Operations<A>.IsNaN(sum))
                         value = sum;
                 }
             }
@@ -724,7 +724,7 @@ namespace Extreme
                 for (i = 0; i < m; i++)
                 {
                     temp = work[i];
-                    if (Operations<A>.LessThan.Invoke(value, temp) || O(temp)) value = temp;
+                    if (Operations<A>.LessThan.Invoke(value, temp) || Operations<A>.IsNaN(temp)) value = temp;
                 }
             }
             else if (norm == MatrixNorm.FrobeniusNorm || norm == MatrixNorm.Frobenius)

@@ -202,7 +202,7 @@ namespace Extreme
                 // A zero matrix already holds its eigenvalues in d, and z is left as given.
                 if (orgnrm != 0d)
                 {
-                    eps = RQ.O('E');
+                    eps = RQ.DLAMCH('E');
                     bool failed = false;
                     start = 0;
                     while (start < n)
@@ -720,10 +720,10 @@ namespace Extreme
             if (n == 0) return;
 
             // .. Set the constants to control overflow.
-            unfl = RQ.O('S');
+            unfl = RQ.DLAMCH('S');
             ovfl = 1d / unfl;
             RQ.O(ref unfl, ref ovfl);
-            ulp = RQ.O('P');
+            ulp = RQ.DLAMCH('P');
             // smlnum grows with n and 1/ulp, so the perturbed pivots stay well above underflow.
             smlnum = unfl * (n / ulp);
 

@@ -127,8 +127,8 @@ namespace Extreme
                 return;
             }
             // Get machine constants.
-            safeMinimum = RQ.O('S');
-            precision = RQ.O('P');
+            safeMinimum = RQ.DLAMCH('S');
+            precision = RQ.DLAMCH('P');
             smallNumber = safeMinimum / precision;
             bigNumber = 1 / smallNumber;
             minScale = Math.Sqrt(smallNumber);
@@ -296,7 +296,7 @@ namespace Extreme
             //
             //     Estimate the 1-norm of the inverse.
             //
-            safeMinimum = RQ.O('S');
+            safeMinimum = RQ.DLAMCH('S');
             estimateStep = 0;
             normType = MatrixNorm.OneNorm;
             while (true)

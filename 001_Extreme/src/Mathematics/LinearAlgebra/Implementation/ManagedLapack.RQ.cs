@@ -296,12 +296,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 
             //     Determine machine dependent parameters to control overflow.
 
-            smlnum = O('S');
+            smlnum = BO<double>.DLAMCH('S');
             // bignum is kept as the exact reciprocal of smlnum after each adjustment, so the two
             // thresholds always bracket the same range.
             bignum = 1d / smlnum;
-            O(ref smlnum, ref bignum);
-            smlnum = smlnum / O('P');
+            BO<double>.Ignore(ref smlnum, ref bignum);
+            smlnum = smlnum / BO<double>.DLAMCH('P');
             bignum = 1d / smlnum;
             // scale starts at 1 and is only ever multiplied by factors at most 1, or set to 0 on a
             // zero pivot.
@@ -574,7 +574,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                                 }
                                 // Each rescale of x is multiplied into scale, so on return A * x =
                                 // scale * b still holds for the original b.
-                                x[j] = O(x[j], tjjs);
+                                x[j] = DoubleComplexOperations.Divide(x[j], tjjs);
                                 xj = abs1(x[j]);
                             } else if (tjj > 0.0) {
 
@@ -598,7 +598,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                                     scale = scale * rec;
                                     xmax = xmax * rec;
                                 }
-                                x[j] = O(x[j], tjjs);
+                                x[j] = DoubleComplexOperations.Divide(x[j], tjjs);
 
                                 xj = abs1(x[j]);
                             } else {
@@ -704,7 +704,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                                     // Once uscal changes, the dot product is formed inline with
                                     // the scaled column, and x(j) is later computed by the branch
                                     // for an already divided sum instead of the pivot checks.
-                                    uscal = O(uscal, tjjs);
+                                    uscal = DoubleComplexOperations.Divide(uscal, tjjs);
                                 }
                                 if (rec < 1.0) {
                                     LinearAlgebra.MultiplyInPlace(n, rec, x);
@@ -777,7 +777,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                                                 xmax = xmax * rec;
                                             }
                                         }
-                                        x[j] = O(x[j], tjjs);
+                                        x[j] = DoubleComplexOperations.Divide(x[j], tjjs);
                                     } else if (tjj > 0.0) {
                                         //
                                         //                             0 < abs(A(j,j)) <= SMLNUM:
@@ -791,7 +791,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                                             scale = scale * rec;
                                             xmax = xmax * rec;
                                         }
-                                        x[j] = O(x[j], tjjs);
+                                        x[j] = DoubleComplexOperations.Divide(x[j], tjjs);
                                     } else {
                                         //
                                         //                             A(j,j) = 0:  Set x(1:n) = 0, x(j) = 1, and
@@ -809,7 +809,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                                 //              Compute x(j) := x(j) / A(j,j)  - CSUMJ if the dot
                                 //              product has already been divided by 1/A(j,j).
                                 //
-                                x[j] = O(x[j], tjjs) - csumj;
+                                x[j] = DoubleComplexOperations.Divide(x[j], tjjs) - csumj;
                             }
                             // Computing MAX
                             xmax = Math.Max(xmax, abs1(x[j]));
@@ -844,7 +844,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                                     //
                                     // Computing MIN
                                     rec = Math.Min(1.0, rec * tjj);
-                                    uscal = O(uscal, tjjs);
+                                    uscal = DoubleComplexOperations.Divide(uscal, tjjs);
                                 }
                                 if (rec < 1.0) {
                                     LinearAlgebra.MultiplyInPlace(n, rec, x);
@@ -915,7 +915,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                                                 xmax = xmax * rec;
                                             }
                                         }
-                                        x[j] = O((x[j]), tjjs);
+                                        x[j] = DoubleComplexOperations.Divide(x[j], tjjs);
                                     } else if (tjj > 0.0) {
                                         //
                                         //                             0 < abs(A(j,j)) <= SMLNUM:
@@ -929,7 +929,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                                             scale = scale * rec;
                                             xmax = xmax * rec;
                                         }
-                                        x[j] = O((x[j]), tjjs);
+                                        x[j] = DoubleComplexOperations.Divide(x[j], tjjs);
                                     } else {
                                         //
                                         //                             A(j,j) = 0:  Set x(1:n) = 0, x(j) = 1, and
@@ -947,7 +947,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                                 //              Compute x(j) := x(j) / A(j,j)  - CSUMJ if the dot
                                 //              product has already been divided by 1/A(j,j).
                                 //
-                                x[j] = O((x[j]), tjjs) - csumj;
+                                x[j] = DoubleComplexOperations.Divide(x[j], tjjs) - csumj;
                             }
                             // Computing MAX
                             xmax = Math.Max(xmax, abs1(x[j]));
@@ -1171,7 +1171,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
             //     General case
 
             beta = -ManagedLapack.CopySign(AB(alphr, alphi, xnorm), alphr);
-            safmin = O('S') / O('E');
+            safmin = BO<double>.DLAMCH('S') / BO<double>.DLAMCH('E');
             rsafmn = 1d / safmin;
 
             knt = 0;
@@ -1198,7 +1198,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
             // tau = (beta - alpha) / beta taken componentwise. With beta = -5, alphr = 3 and alphi
             // = 0, tau = 1.6 + 0i.
             tau = new DoubleComplex((beta - alphr) / beta, -alphi / beta);
-            alpha = O(DoubleComplex.One, DoubleComplexOperations.Subtract(alpha, beta));
+            alpha = DoubleComplexOperations.Divide(DoubleComplex.One, DoubleComplexOperations.Subtract(alpha, beta));
             // Scaling x produces v, whose leading 1 is implicit and not stored.
             LinearAlgebra.MultiplyInPlace(n - 1, alpha, x);
 
