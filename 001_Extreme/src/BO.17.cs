@@ -314,7 +314,7 @@ namespace Extreme
 
             // The delegate is created once and cached in a static field for later calls.
             if (BO<A>.acc == null)
-                BO<A>.acc = new Func<Complex<A>, A>(BO<A>.WB);
+                BO<A>.acc = new Func<Complex<A>, A>(BO<A>.Cabs1);
             var f = BO<A>.acc;
 
             IDAMAX = 0;

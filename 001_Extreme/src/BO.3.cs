@@ -90,7 +90,7 @@ namespace Extreme
             // The magnitude function is resolved once and cached in abp. Every magnitude
             // comparison below goes through cabs1, so changing it changes deflation, window and
             // shift decisions together.
-            if (abp == null) abp = JB;
+            if (abp == null) abp = Cabs1;
             Func<Complex<A>, A> cabs1 = abp;
 
             info = 0;

@@ -15,7 +15,7 @@ namespace Extreme
         public static void O(bool upper, A a1, Complex<A> a2, A a3, A b1, Complex<A> b2, A b3,
             out A csu, out Complex<A> snu, out A csv, out Complex<A> snv, out A csq, out Complex<A> snq)
         {
-            Func<Complex<A>, A> abs1 = KB;
+            Func<Complex<A>, A> abs1 = Cabs1;
             A ssmin, ssmax, snr, csr, snl, csl;
             Complex<A> r;
 

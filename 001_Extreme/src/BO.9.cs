@@ -420,7 +420,7 @@ namespace Extreme {
             bigNum = Operations<A>.Divide(Operations<A>.One, smallNum);
             // Z adjusts the pair of limits together before they are used, so both must be passed
             // in.
-            Z(ref smallNum, ref bigNum);
+            Ignore(ref smallNum, ref bigNum);
             denominator = divisor;
             numerator = Operations<A>.One;
             // The loop multiplies x by factors of smallNum or bigNum until the rest of 1 / divisor

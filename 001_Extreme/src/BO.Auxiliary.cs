@@ -11,6 +11,229 @@ namespace Extreme
     internal partial class BO<A>
     {
         /// <summary>
+        /// CABS1: |Re z| + |Im z|.
+        /// </summary>
+        private static A Cabs1(Complex<A> z)
+        {
+            return Operations<A>.Add(Operations<A>.Abs(z.Re), Operations<A>.Abs(z.Im));
+        }
+
+        /// <summary>
+        /// DLADIV: p + i*q = (a + i*b) / (c + i*d) in real arithmetic, scaled to avoid overflow.
+        /// </summary>
+        public static void V(A a, A b, A c, A d, out A p, out A q)
+        {
+            if (Operations<A>.LessThan(Operations<A>.Abs(d), Operations<A>.Abs(c)))
+            {
+                A e = Operations<A>.Divide(d, c);
+                A f = Operations<A>.Add(c, Operations<A>.Multiply(d, e));
+                p = Operations<A>.Divide(Operations<A>.Add(a, Operations<A>.Multiply(b, e)), f);
+                q = Operations<A>.Divide(Operations<A>.Subtract(b, Operations<A>.Multiply(a, e)), f);
+            }
+            else
+            {
+                A e = Operations<A>.Divide(c, d);
+                A f = Operations<A>.Add(d, Operations<A>.Multiply(c, e));
+                p = Operations<A>.Divide(Operations<A>.Add(b, Operations<A>.Multiply(a, e)), f);
+                q = Operations<A>.Divide(Operations<A>.Subtract(Operations<A>.Multiply(b, e), a), f);
+            }
+        }
+
+        /// <summary>
+        /// Replaces value by candidate when candidate is larger or NaN, as the norm routines do.
+        /// </summary>
+        private static A MaxOrNaN(A value, A candidate)
+        {
+            return Operations<A>.LessThan(value, candidate) || Operations<A>.IsNaN(candidate) ? candidate : value;
+        }
+
+        /// <summary>
+        /// DLANGE: the max-abs, one, infinity or Frobenius norm of the m by n matrix a. work (m
+        /// entries) is used for the infinity norm only.
+        /// </summary>
+        public static A O(MatrixNorm norm, int m, int n, Array2D<A> a, Array1D<A> work)
+        {
+            A value = Operations<A>.Zero;
+            if (Math.Min(m, n) == 0) return value;
+            if (norm == MatrixNorm.Maximum)
+            {
+                for (int j = 0; j < n; j++)
+                    for (int i = 0; i < m; i++)
+                        value = MaxOrNaN(value, Operations<A>.Abs(a[i, j]));
+            }
+            else if (norm == MatrixNorm.OneNorm)
+            {
+                for (int j = 0; j < n; j++)
+                {
+                    A sum = Operations<A>.Zero;
+                    for (int i = 0; i < m; i++)
+                        sum = Operations<A>.Add(sum, Operations<A>.Abs(a[i, j]));
+                    value = MaxOrNaN(value, sum);
+                }
+            }
+            else if (norm == MatrixNorm.InfinityNorm)
+            {
+                for (int i = 0; i < m; i++)
+                    work[i] = Operations<A>.Zero;
+                for (int j = 0; j < n; j++)
+                    for (int i = 0; i < m; i++)
+                        work[i] = Operations<A>.Add(work[i], Operations<A>.Abs(a[i, j]));
+                for (int i = 0; i < m; i++)
+                    value = MaxOrNaN(value, work[i]);
+            }
+            else
+            {
+                A scale = Operations<A>.Zero;
+                A sum = Operations<A>.One;
+                for (int j = 0; j < n; j++)
+                    V(m, a.Column(j), ref scale, ref sum);
+                value = Operations<A>.Multiply(scale, Operations<A>.Sqrt(sum));
+            }
+            return value;
+        }
+
+        /// <summary>
+        /// DLANSY: the max-abs, one (= infinity) or Frobenius norm of the symmetric matrix whose
+        /// uplo triangle is stored in a. work (n entries) is used for the one and infinity norms.
+        /// </summary>
+        public static A O(MatrixNorm norm, MatrixTriangle uplo, int n, Array2D<A> a, Array1D<A> work)
+        {
+            A value = Operations<A>.Zero;
+            if (n == 0) return value;
+            bool upper = uplo == MatrixTriangle.Upper;
+            if (norm == MatrixNorm.Maximum)
+            {
+                for (int j = 0; j < n; j++)
+                {
+                    int first = upper ? 0 : j;
+                    int last = upper ? j : n - 1;
+                    for (int i = first; i <= last; i++)
+                        value = MaxOrNaN(value, Operations<A>.Abs(a[i, j]));
+                }
+            }
+            else if (norm == MatrixNorm.OneNorm || norm == MatrixNorm.InfinityNorm)
+            {
+                if (upper)
+                {
+                    for (int j = 0; j < n; j++)
+                    {
+                        A sum = Operations<A>.Zero;
+                        for (int i = 0; i < j; i++)
+                        {
+                            A absa = Operations<A>.Abs(a[i, j]);
+                            sum = Operations<A>.Add(sum, absa);
+                            work[i] = Operations<A>.Add(work[i], absa);
+                        }
+                        work[j] = Operations<A>.Add(sum, Operations<A>.Abs(a[j, j]));
+                    }
+                    for (int i = 0; i < n; i++)
+                        value = MaxOrNaN(value, work[i]);
+                }
+                else
+                {
+                    for (int i = 0; i < n; i++)
+                        work[i] = Operations<A>.Zero;
+                    for (int j = 0; j < n; j++)
+                    {
+                        A sum = Operations<A>.Add(work[j], Operations<A>.Abs(a[j, j]));
+                        for (int i = j + 1; i < n; i++)
+                        {
+                            A absa = Operations<A>.Abs(a[i, j]);
+                            sum = Operations<A>.Add(sum, absa);
+                            work[i] = Operations<A>.Add(work[i], absa);
+                        }
+                        value = MaxOrNaN(value, sum);
+                    }
+                }
+            }
+            else
+            {
+                A scale = Operations<A>.Zero;
+                A sum = Operations<A>.One;
+                if (upper)
+                {
+                    for (int j = 1; j < n; j++)
+                        V(j, a.Column(j), ref scale, ref sum);
+                }
+                else
+                {
+                    for (int j = 0; j < n - 1; j++)
+                        V(n - j - 1, a.ColumnFrom(j + 1, j), ref scale, ref sum);
+                }
+                sum = Operations<A>.Multiply(Operations<A>.FromInt32(2), sum);
+                V(n, a.VectorFrom(0, 0, a.LeadingDimension + 1), ref scale, ref sum);
+                value = Operations<A>.Multiply(scale, Operations<A>.Sqrt(sum));
+            }
+            return value;
+        }
+
+        /// <summary>
+        /// DLANTR: the max-abs, one, infinity or Frobenius norm of the m by n trapezoidal matrix
+        /// whose uplo part is stored in a; with a unit diagonal the stored diagonal is not read.
+        /// work (m entries) is used for the infinity norm only.
+        /// </summary>
+        public static A O(MatrixNorm norm, MatrixTriangle uplo, MatrixDiagonal diag, int m, int n, Array2D<A> a, Array1D<A> work)
+        {
+            A value = Operations<A>.Zero;
+            if (Math.Min(m, n) == 0) return value;
+            bool upper = uplo == MatrixTriangle.Upper;
+            bool unit = diag == MatrixDiagonal.UnitDiagonal;
+            if (norm == MatrixNorm.Maximum)
+            {
+                if (unit) value = Operations<A>.One;
+                for (int j = 0; j < n; j++)
+                {
+                    int first = upper ? 0 : (unit ? j + 1 : j);
+                    int last = upper ? Math.Min(m - 1, unit ? j - 1 : j) : m - 1;
+                    for (int i = first; i <= last; i++)
+                        value = MaxOrNaN(value, Operations<A>.Abs(a[i, j]));
+                }
+            }
+            else if (norm == MatrixNorm.OneNorm)
+            {
+                for (int j = 0; j < n; j++)
+                {
+                    A sum = unit ? Operations<A>.One : Operations<A>.Zero;
+                    int first = upper ? 0 : (unit ? j + 1 : j);
+                    int last = upper ? Math.Min(m - 1, unit ? j - 1 : j) : m - 1;
+                    for (int i = first; i <= last; i++)
+                        sum = Operations<A>.Add(sum, Operations<A>.Abs(a[i, j]));
+                    value = MaxOrNaN(value, sum);
+                }
+            }
+            else if (norm == MatrixNorm.InfinityNorm)
+            {
+                for (int i = 0; i < m; i++)
+                    work[i] = unit && i < n ? Operations<A>.One : Operations<A>.Zero;
+                for (int j = 0; j < n; j++)
+                {
+                    int first = upper ? 0 : (unit ? j + 1 : j);
+                    int last = upper ? Math.Min(m - 1, unit ? j - 1 : j) : m - 1;
+                    for (int i = first; i <= last; i++)
+                        work[i] = Operations<A>.Add(work[i], Operations<A>.Abs(a[i, j]));
+                }
+                for (int i = 0; i < m; i++)
+                    value = MaxOrNaN(value, work[i]);
+            }
+            else
+            {
+                A scale = unit ? Operations<A>.One : Operations<A>.Zero;
+                A sum = unit ? Operations<A>.FromInt32(Math.Min(m, n)) : Operations<A>.One;
+                for (int j = 0; j < n; j++)
+                {
+                    if (upper)
+                        V(Math.Min(m, unit ? j : j + 1), a.Column(j), ref scale, ref sum);
+                    else if (unit)
+                        V(m - j - 1, a.ColumnFrom(Math.Min(m - 1, j + 1), j), ref scale, ref sum);
+                    else
+                        V(m - j, a.ColumnFrom(j, j), ref scale, ref sum);
+                }
+                value = Operations<A>.Multiply(scale, Operations<A>.Sqrt(sum));
+            }
+            return value;
+        }
+
+        /// <summary>
         /// DLASSQ: updates scale and sumsq so that scale^2 * sumsq becomes x(1)^2 + ... + x(n)^2
         /// + scale^2 * sumsq, without overflow.
         /// </summary>

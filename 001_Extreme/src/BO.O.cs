@@ -262,7 +262,7 @@ internal partial class BO<A>
         // The modulus delegate is created on first use and cached in a shared field.
         if (abu == null)
         {
-            abu = new Func<Complex<A>, A>(OB);
+            abu = new Func<Complex<A>, A>(Cabs1);
         }
         Func<Complex<A>, A> cabs1 = abu;
 

@@ -57,7 +57,7 @@ namespace Extreme
             bigNumber = Operations<A>.Divide.Invoke(Operations<A>.One, smallNumber);
             // Z may adjust both limits together, so bigNumber is not necessarily exactly
             // 1/smallNumber afterwards.
-            BO<A>.Z(ref smallNumber, ref bigNumber);
+            BO<A>.Ignore(ref smallNumber, ref bigNumber);
             denominator = divisor;
             numerator = Operations<A>.One;
             do {

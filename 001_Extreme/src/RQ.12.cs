@@ -150,7 +150,7 @@ namespace Extreme
 
                     /* A is upper triangular. */
 
-                    for (j = 0; j < f(n); j++)
+                    for (j = 0; j < n; j++)
                     {
                         // For upper triangular A this takes rows 0..j-1 of column j, the part
                         // above the diagonal, so column 0 gets a norm of 0.

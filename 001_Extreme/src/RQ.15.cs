@@ -694,7 +694,7 @@ namespace Extreme
             eps = DLAMCH('P');
             smlnum = DLAMCH('S');
             bignum = 1 / smlnum;
-            O(ref smlnum, ref bignum);
+            Ignore(ref smlnum, ref bignum);
 
             // Thresholds near the square root of the safe range keep the norms squared during the
             // iteration from overflowing or underflowing.

@@ -99,7 +99,7 @@ namespace Extreme
 				i = Math.Min(nextColumn + 1, m);
 				V(m, i, a, tau, work, out innerInfo);
 				if (i < n)
-					CB(MatrixOperationSide.Left, TransposeOperation.Transpose, m, n - i, i, a, tau, a.From(0, i), work, out innerInfo);
+					DORM2R(MatrixOperationSide.Left, TransposeOperation.Transpose, m, n - i, i, a, tau, a.From(0, i), work, out innerInfo);
 			}
 
 			// Factorize free columns
@@ -800,7 +800,7 @@ namespace Extreme
 						j2 = Math.Min(ju - j, kv + 1) - jb;
 						j3 = Math.Max(0, ju - j - kv - 1);
 
-						W(j2, a.From(kv - jb + 1, j + jb, ldab - 1), 1, jb, ipiv.From(j), 1);
+						O(j2, a.From(kv - jb + 1, j + jb, ldab - 1), 1, jb, ipiv.From(j), 1);
 
                         // Adjust IPIV.
                         for (i = j; i < j + jb; i++)

@@ -125,7 +125,7 @@ namespace Extreme
 		if (n == 0) return;
 		unfl = DLAMCH('S');
 		ovfl = 1d / unfl;
-		O(ref unfl, ref ovfl);
+		Ignore(ref unfl, ref ovfl);
 		ulp = DLAMCH('P');
 		// smlnum is the smallest magnitude treated as nonzero in the solves, and bignum its
 		// reciprocal bound; for example, with n = 100 the threshold is unfl * 100 / ulp.

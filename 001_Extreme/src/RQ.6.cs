@@ -112,7 +112,7 @@ namespace Extreme
                 {
                     // Applies Q' from the fixed-column factorization to the remaining columns, so
                     // the free-column norms below are taken on the updated data.
-                    ZUNM2R(MatrixOperationSide.Left, TransposeOperation.ConjugateTranspose, m, n - ma, ma, a, tau, a.From(0, ma), work, out info);
+                    O(MatrixOperationSide.Left, TransposeOperation.ConjugateTranspose, m, n - ma, ma, a, tau, a.From(0, ma), work, out info);
                 }
             }
 
