@@ -9,7 +9,7 @@ using static Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack;
 
 namespace Extreme
 {
-    internal partial class RQ : BO<double>
+    internal partial class RQ
     {
 
         /// <summary>

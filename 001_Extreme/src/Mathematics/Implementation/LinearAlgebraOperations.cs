@@ -114,6 +114,41 @@ namespace Extreme.Mathematics.Implementation
 		public abstract TReal SymmetricMatrixNorm(MatrixNorm norm, MatrixTriangle storageTriangle, int n, Array2D<TComplex> a);
 		public abstract TReal HermitianMatrixNorm(MatrixNorm norm, MatrixTriangle storageTriangle, int n, Array2D<TComplex> a);
 
+		/// <summary>
+		/// y := alpha * A * x + beta * y for the complex symmetric (not Hermitian) band matrix A of
+		/// order n with k off-diagonals, whose storageTriangle half is stored by columns in a with
+		/// the diagonal in row k (upper) or row 0 (lower).
+		/// </summary>
+		public virtual void BandSymmetricMultiplyAndAddInPlace(MatrixTriangle storageTriangle, int n, int k, TComplex alpha, Array2D<TComplex> a, ArraySlice<TComplex> x, TComplex beta, ArraySlice<TComplex> y)
+		{
+			if (n == 0 || (Operations<TComplex>.IsZero(alpha) && Operations<TComplex>.IsOne(beta)))
+				return;
+			if (!Operations<TComplex>.IsOne(beta))
+			{
+				for (int i = 0; i < n; i++)
+					y[i] = Operations<TComplex>.IsZero(beta) ? Operations<TComplex>.Zero : Operations<TComplex>.Multiply(beta, y[i]);
+			}
+			if (Operations<TComplex>.IsZero(alpha))
+				return;
+			bool upper = storageTriangle == MatrixTriangle.Upper;
+			for (int j = 0; j < n; j++)
+			{
+				TComplex temp1 = Operations<TComplex>.Multiply(alpha, x[j]);
+				TComplex temp2 = Operations<TComplex>.Zero;
+				int first = upper ? Math.Max(0, j - k) : j + 1;
+				int last = upper ? j - 1 : Math.Min(n - 1, j + k);
+				int offset = upper ? k - j : -j;
+				for (int i = first; i <= last; i++)
+				{
+					TComplex aij = a[offset + i, j];
+					y[i] = Operations<TComplex>.Add(y[i], Operations<TComplex>.Multiply(temp1, aij));
+					temp2 = Operations<TComplex>.Add(temp2, Operations<TComplex>.Multiply(aij, x[i]));
+				}
+				TComplex diagonal = a[upper ? k : 0, j];
+				y[j] = Operations<TComplex>.Add(y[j], Operations<TComplex>.Add(Operations<TComplex>.Multiply(temp1, diagonal), Operations<TComplex>.Multiply(alpha, temp2)));
+			}
+		}
+
 		#endregion
 
 		#region IImplementation Members

@@ -598,7 +598,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
     public override void Copy(MatrixTriangle storageTriangle, int m, int n, Array2D<DoubleComplex> a, Array2D<DoubleComplex> b) {
       // For full storage the whole m by n block is copied. For Upper or Lower, only that triangle
       // is copied, as the remarks describe.
-      RQ.O(storageTriangle, m, n, a, b);
+      ManagedLapack.ZLACPY(storageTriangle, m, n, a, b);
     }
 
 

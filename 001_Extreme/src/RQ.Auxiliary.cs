@@ -3,7 +3,11 @@ using Extreme.Mathematics;
 
 namespace Extreme
 {
-    internal partial class RQ
+    /// <summary>
+    /// The double routines call the generic auxiliary routines of BO by their overloads, so RQ
+    /// derives from BO&lt;double&gt;.
+    /// </summary>
+    internal partial class RQ : BO<double>
     {
         /// <summary>
         /// Delegates to Cabs1, each created on first use by the routine that reads it.
