@@ -178,7 +178,7 @@ namespace Extreme
                     // base-2 log.
                     shiftCount = Math.Max(10,
                         size /
-                        ManagedLapack.ToLapackChar(Math.Log(size) /
+                        ManagedLapack.RoundToInt32(Math.Log(size) /
                                          0.6931471805599453));
                 }
 

@@ -1,6 +1,8 @@
 using System;
 using Extreme.Mathematics.Generic.LinearAlgebra.Implementation;
 
+[assembly: Extreme.ImplementationProvider(typeof(Extreme.Mathematics.Generic.ManagedCoreProvider<>))]
+
 namespace Extreme.Mathematics.Generic
 {
     #region Classes

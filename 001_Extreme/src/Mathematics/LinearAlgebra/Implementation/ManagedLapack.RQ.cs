@@ -257,9 +257,9 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 
             int lda = a.LeadingDimension;
 
-            Func<DoubleComplex, double> abs1 = AB;
+            Func<DoubleComplex, double> abs1 = Cabs1;
 
-            Func<DoubleComplex, double> abs2 = BB;
+            Func<DoubleComplex, double> abs2 = Cabs2;
 
             // Function Body
 
@@ -1056,9 +1056,9 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                 if (left) {
                     // lastc narrows C to the part that can change. work must hold at least lastc
                     // entries.
-                    lastc = V(lastv, n, c);
+                    lastc = BO<DoubleComplex>.V(lastv, n, c);
                 } else {
-                    lastc = O(m, lastv, c);
+                    lastc = BO<DoubleComplex>.O(m, lastv, c);
                 }
             }
             if (left) {
@@ -1170,7 +1170,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 
             //     General case
 
-            beta = -ManagedLapack.CopySign(AB(alphr, alphi, xnorm), alphr);
+            beta = -ManagedLapack.CopySign(BO<double>.AB(alphr, alphi, xnorm), alphr);
             safmin = BO<double>.DLAMCH('S') / BO<double>.DLAMCH('E');
             rsafmn = 1d / safmin;
 
@@ -1193,7 +1193,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                 // over, which restores their accuracy.
                 xnorm = LinearAlgebra.TwoNorm(n - 1, x);
                 alpha = new DoubleComplex(alphr, alphi);
-                beta = -ManagedLapack.CopySign(AB(alphr, alphi, xnorm), alphr);
+                beta = -ManagedLapack.CopySign(BO<double>.AB(alphr, alphi, xnorm), alphr);
             }
             // tau = (beta - alpha) / beta taken componentwise. With beta = -5, alphr = 3 and alphi
             // = 0, tau = 1.6 + 0i.
