@@ -140,7 +140,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 coreOperations.TriangularInvert(storageTriangle, diag, n, a, out info);
             }
             else
-                LapackRoutines.Dtrtri(storageTriangle, diag, n, a, out info);
+                RQ.V(storageTriangle, diag, n, a, out info);
         }
 
         public override void TriangularSolve(
