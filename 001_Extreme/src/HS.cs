@@ -12,7 +12,7 @@ namespace Extreme {
 
         public HS() { }
 
-        public double AB {
+        public double Tolerance {
             get { return AbsoluteTolerance; }
             set {
                 if (value < 0) throw new ArgumentOutOfRangeException("value");

@@ -84,7 +84,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
             {
                 // The argument position follows the reference routine's numbering, which is why
                 // the check on x's stride reports 7.
-                ReportArgumentError("ZTPSV ", info);
+                XERBLA("ZTPSV ", info);
                 return;
             }
 
@@ -570,7 +570,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
             }
             if (info != 0)
             {
-                ReportArgumentError("ZTRMM ", info);
+                XERBLA("ZTRMM ", info);
                 return;
             }
 

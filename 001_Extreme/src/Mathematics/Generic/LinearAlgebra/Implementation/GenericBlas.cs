@@ -104,7 +104,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
             // On any invalid argument the error is reported and C is left unmodified.
             if (info != 0)
             {
-                ReportInvalidArgument("ZGEMM ", info);
+                XERBLA("ZGEMM ", info);
                 return;
             }
 
@@ -481,7 +481,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
             // An invalid argument is reported and y is not touched.
             if (info != 0)
             {
-                ReportInvalidArgument("ZGEMV ", info);
+                XERBLA("ZGEMV ", info);
                 return;
             }
 
@@ -729,7 +729,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
             // After an invalid argument A is returned unmodified.
             if (info != 0)
             {
-                ReportInvalidArgument("ZGERC ", info);
+                XERBLA("ZGERC ", info);
                 return;
             }
 
@@ -837,7 +837,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
             }
             if (info != 0)
             {
-                ReportInvalidArgument("ZGERU ", info);
+                XERBLA("ZGERU ", info);
                 return;
             }
 
