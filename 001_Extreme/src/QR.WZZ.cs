@@ -4,6 +4,7 @@ namespace Extreme
 
 	using Extreme.Collections;
 	using Extreme.Mathematics;
+	using static Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack;
 	using Extreme.Mathematics.Implementation;
 	using Extreme.Mathematics.LinearAlgebra.Implementation;
 
@@ -105,20 +106,20 @@ namespace Extreme
 
 				if (upper) {
 					// Multiply by inv(U**H).
-					O(MatrixTriangle.Upper, TransposeOperation.ConjugateTranspose, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scalel, rwork, out info);
+					ZLATRS(MatrixTriangle.Upper, TransposeOperation.ConjugateTranspose, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scalel, rwork, out info);
 					// After the first solve the scaling norms in rwork are already filled in, so
 					// the second solve can reuse them.
 					normin = MatrixNorm.OneNorm;
 
 					// Multiply by inv(U).
-					O(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scaleu, rwork, out info);
+					ZLATRS(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scaleu, rwork, out info);
 				} else {
 					// Multiply by inv(L).
-					O(MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scalel, rwork, out info);
+					ZLATRS(MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scalel, rwork, out info);
 					normin = MatrixNorm.OneNorm;
 
 					// Multiply by inv(L**H).
-					O(MatrixTriangle.Lower, TransposeOperation.ConjugateTranspose, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scaleu, rwork, out info);
+					ZLATRS(MatrixTriangle.Lower, TransposeOperation.ConjugateTranspose, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scaleu, rwork, out info);
 				}
 
 				// Multiply by 1/SCALE if doing so will not cause overflow.

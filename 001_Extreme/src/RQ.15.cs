@@ -741,7 +741,7 @@ namespace Extreme
                 V(MatrixTriangle.Lower, n, n, a, vl);
 
                 // Generate the orthogonal matrix in VL
-                CB(n, ilo, ihi, vl, work.From(itau), work.From(iwrk), lwork - iwrk, out ierr);
+                DORGHR(n, ilo, ihi, vl, work.From(itau), work.From(iwrk), lwork - iwrk, out ierr);
                 iwrk = itau;
 
                 // Perform QR iteration, accumulating Schur vectors in VL
@@ -765,7 +765,7 @@ namespace Extreme
                 V(MatrixTriangle.Lower, n, n, a, vr);
 
                 // Generate the orthogonal matrix in VR
-                CB(n, ilo, ihi, vr, work.From(itau), work.From(iwrk), lwork - iwrk, out ierr);
+                DORGHR(n, ilo, ihi, vr, work.From(itau), work.From(iwrk), lwork - iwrk, out ierr);
                 iwrk = itau;
 
                 // Perform QR iteration, accumulating Schur vectors in VR

@@ -123,7 +123,7 @@ namespace Extreme {
                     // The fixed columns' reflectors are applied to the remaining columns before
                     // any pivoting, so the free columns are factored against the already
                     // transformed trailing block.
-                    AB(Extreme.Mathematics.MatrixOperationSide.Left, Extreme.Mathematics.TransposeOperation.Transpose, m, n - na, na, a, tau, a.From(0, na), work, lwork, out info);
+                    DORMQR(Extreme.Mathematics.MatrixOperationSide.Left, Extreme.Mathematics.TransposeOperation.Transpose, m, n - na, na, a, tau, a.From(0, na), work, lwork, out info);
                     iws = System.Math.Max(iws, (int)work[0]);
                 }
 

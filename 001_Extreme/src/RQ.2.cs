@@ -123,11 +123,11 @@ namespace Extreme
         {
           // The reflector annihilates A(row+1:rows, k). On the last row there is nothing below the
           // diagonal, so the else branch passes length 1 and only tau is produced.
-          V(rows - row, ref a.Values[a.GetIndex(row, k)], a.ColumnFrom(row + 1, k), out tau.Values[tau.GetIndex(k)]);
+          ZLARFG(rows - row, ref a.Values[a.GetIndex(row, k)], a.ColumnFrom(row + 1, k), out tau.Values[tau.GetIndex(k)]);
         }
         else
         {
-          V(1, ref a.Values[a.GetIndex(row, k)], a.ColumnFrom(row, k), out tau.Values[tau.GetIndex(k)]);
+          ZLARFG(1, ref a.Values[a.GetIndex(row, k)], a.ColumnFrom(row, k), out tau.Values[tau.GetIndex(k)]);
         }
 
         // The diagonal is set to one so that the column is the full Householder vector v for the
@@ -310,7 +310,7 @@ namespace Extreme
           alpha = a[i, i];
           // The starting row is capped at rows - 1 so that the view stays inside the matrix when i
           // is the last row. The vector length passed in then limits what is actually used.
-          V(rows - i, ref alpha, a.ColumnFrom(Math.Min(i + 2, rows) - 1, i), out tauQ.Values[tauQ.GetIndex(i)]);
+          ZLARFG(rows - i, ref alpha, a.ColumnFrom(Math.Min(i + 2, rows) - 1, i), out tauQ.Values[tauQ.GetIndex(i)]);
           // Only the real part is stored, because the reflector leaves a real value in alpha.
           diagonal[i] = alpha.Re;
           // When this is the last column there is no P(i) reflector to build and no Y or X column
@@ -340,7 +340,7 @@ namespace Extreme
             alpha = a[i, i + 1];
             // The row view is capped at columns - 1 in the same way, for the case where only one
             // entry remains to the right.
-            V(columns - i - 1, ref alpha, a.RowFrom(i, Math.Min(i + 3, columns) - 1), out tauP.Values[tauP.GetIndex(i)]);
+            ZLARFG(columns - i - 1, ref alpha, a.RowFrom(i, Math.Min(i + 3, columns) - 1), out tauP.Values[tauP.GetIndex(i)]);
             offDiagonal[i] = alpha.Re;
             // The unit value stands in so that the row is the full reflector vector for the X
             // products. On this path it is left in place, as in the standard blocked routine,
@@ -376,7 +376,7 @@ namespace Extreme
 
           // Generate the reflector P(i)
           alpha = a[i, i];
-          V(columns - i, ref alpha, a.RowFrom(i, Math.Min(i + 2, columns) - 1), out tauP.Values[tauP.GetIndex(i)]);
+          ZLARFG(columns - i, ref alpha, a.RowFrom(i, Math.Min(i + 2, columns) - 1), out tauP.Values[tauP.GetIndex(i)]);
           diagonal[i] = alpha.Re;
           if (!(i + 1 >= rows))
           {
@@ -399,7 +399,7 @@ namespace Extreme
 
             // Generate the reflector Q(i)
             alpha = a[i + 1, i];
-            V(rows - i - 1, ref alpha, a.ColumnFrom(Math.Min(i + 3, rows) - 1, i), out tauQ.Values[tauQ.GetIndex(i)]);
+            ZLARFG(rows - i - 1, ref alpha, a.ColumnFrom(Math.Min(i + 3, rows) - 1, i), out tauQ.Values[tauQ.GetIndex(i)]);
             offDiagonal[i] = alpha.Re;
             a[i + 1, i] = DoubleComplex.One;
 

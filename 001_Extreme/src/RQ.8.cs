@@ -2,6 +2,7 @@ using Extreme.Collections;
 using Extreme.Mathematics.Implementation;
 using Extreme.Mathematics.LinearAlgebra.Implementation;
 using System;
+using static Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack;
 
 namespace Extreme
 {
@@ -439,7 +440,7 @@ namespace Extreme
                     while (i >= 0)
                     {
                         alpha = matrix[i, i + 1];
-                        V(i + 1, ref alpha, ((Extreme.Collections.ArraySlice<Extreme.Mathematics.DoubleComplex>)(matrix.Column(i + 1))), out taui);
+                        ZLARFG(i + 1, ref alpha, ((Extreme.Collections.ArraySlice<Extreme.Mathematics.DoubleComplex>)(matrix.Column(i + 1))), out taui);
                         // The reflector generator returns a real beta in alpha, and it becomes the
                         // off-diagonal entry.
                         offDiagonal[i] = alpha.Re;
@@ -477,7 +478,7 @@ namespace Extreme
                         // The vector passed starts two rows below the diagonal. min(i + 3, n)
                         // keeps the start inside the matrix on the last step, where the vector is
                         // empty. For example, with n = 4 and i = 2, the start is row 3.
-                        V(n - i - 1, ref alpha, ((Extreme.Collections.ArraySlice<Extreme.Mathematics.DoubleComplex>)(matrix.ColumnFrom(System.Math.Min(i + 3, n) - 1, i))), out taui);
+                        ZLARFG(n - i - 1, ref alpha, ((Extreme.Collections.ArraySlice<Extreme.Mathematics.DoubleComplex>)(matrix.ColumnFrom(System.Math.Min(i + 3, n) - 1, i))), out taui);
                         offDiagonal[i] = alpha.Re;
                         condition = !(taui != Extreme.Mathematics.DoubleComplex.Zero);
                         if (!(condition))
