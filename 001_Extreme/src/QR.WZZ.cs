@@ -99,7 +99,7 @@ namespace Extreme
 			while (true) {
 				// Reverse-communication loop: the estimator sets kase to request a product with
 				// inv(A) applied to work, and sets kase to 0 once ainvnm is final.
-				O(n, work.From(n), work, ref ainvnm, ref kase, isave);
+				ZLACN2(n, work.From(n), work, ref ainvnm, ref kase, isave);
 				if (kase == 0) {
 					break;
 				}
@@ -132,7 +132,7 @@ namespace Extreme
 						return;
 					}
 
-					O(n, scale, work);
+					ZDRSCL(n, scale, work);
 				}
 			}
 

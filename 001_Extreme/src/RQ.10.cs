@@ -64,15 +64,15 @@ namespace Extreme
 				// This is a reverse-communication estimator of the norm of the inverse. Each
 				// return asks for a solve with A or A^H on work, and kase = 0 means the estimate
 				// is final.
-				O(size, work.From(size), work, ref inverseNorm, ref kase, savedState);
+				ZLACN2(size, work.From(size), work, ref inverseNorm, ref kase, savedState);
 				if (kase == 0)
 					break;
 				// For the 1-norm the estimator first asks for a solve with A (kase 1). For the
 				// infinity norm, kase 2 plays the same role.
 				if (kase == normalKase)
-					O(triangle, TransposeOperation.None, diagonal, normIn, size, matrix, work, out scale, realWork, out info);
+					ZLATRS(triangle, TransposeOperation.None, diagonal, normIn, size, matrix, work, out scale, realWork, out info);
 				else
-					O(triangle, TransposeOperation.ConjugateTranspose, diagonal, normIn, size, matrix, work, out scale, realWork, out info);
+					ZLATRS(triangle, TransposeOperation.ConjugateTranspose, diagonal, normIn, size, matrix, work, out scale, realWork, out info);
 				normIn = MatrixNorm.OneNorm;
 				if (scale != 1.0)
 				{
@@ -82,7 +82,7 @@ namespace Extreme
 					// reciprocalCondition still 0. A zero scale is treated the same way.
 					if (scale < maxElement * smallNumber || scale == 0.0)
 						return;
-					O(size, scale, work);
+					ZDRSCL(size, scale, work);
 				}
 			}
 			if (inverseNorm != 0.0)
@@ -183,7 +183,7 @@ namespace Extreme
 			{
 				// This follows the same reverse-communication scheme as the dense estimator, with
 				// banded solves.
-				O(size, work.From(size), work, ref inverseNorm, ref kase, savedState);
+				ZLACN2(size, work.From(size), work, ref inverseNorm, ref kase, savedState);
 				if (kase == 0)
 					break;
 				if (kase == normalKase)
@@ -197,7 +197,7 @@ namespace Extreme
 					var maxElement = absoluteValue(work[index]);
 					if (scale < maxElement * smallNumber || scale == 0.0)
 						return;
-					O(size, scale, work);
+					ZDRSCL(size, scale, work);
 				}
 			}
 			if (inverseNorm != 0.0)

@@ -365,7 +365,7 @@ namespace Extreme
                     {
                         // work.From(n) is the estimator's scratch space, so it must not overlap
                         // the first n entries.
-                        O(n, work.From(n), work, ref ainvnm, ref kase, isave);
+                        ZLACN2(n, work.From(n), work, ref ainvnm, ref kase, isave);
                         condition = kase == 0;
                         if (condition)
                             break;

@@ -304,7 +304,7 @@ namespace Extreme
                 // Reverse-communication estimator: each call sets estimateStep to request another
                 // solve on work, and 0 means inverseNorm is final. The work entries from order
                 // onward are its private scratch and must not be touched by the solves.
-                RQ.O(order, work.From(order), work, ref inverseNorm, ref estimateStep, estimateState);
+                RQ.ZLACN2(order, work.From(order), work, ref inverseNorm, ref estimateStep, estimateState);
                 if (estimateStep == 0)
                     break;
                 // Each pass solves with A = U'*U (or L*L') by two scaled triangular solves, so
@@ -350,7 +350,7 @@ namespace Extreme
                     {
                         return;
                     }
-                    RQ.O(order, scale, work);
+                    RQ.ZDRSCL(order, scale, work);
                 }
             }
             //
