@@ -45,13 +45,13 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         public override void LUDecompose(
             int m, int n, ComplexMatrix a, IntVector ipiv, out int info)
         {
-            LapackRoutines.Zgetrf(m, n, a, ipiv, out info);
+            RQ.ZGETRF(m, n, a, ipiv, out info);
         }
 
         public override void LUSolve(
             TransposeOperation trans, int n, int nrhs, ComplexMatrix a, IntVector ipiv, ComplexMatrix b, out int info)
         {
-            LapackRoutines.Zgetrs(trans, n, nrhs, a, ipiv, b, out info);
+            RQ.ZGETRS(trans, n, nrhs, a, ipiv, b, out info);
         }
 
         public override void LUInvert(int n, ComplexMatrix a, IntVector ipiv, out int info)
