@@ -62,7 +62,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             int lwork = n * nb;
             ComplexVector work = new ComplexVector(lwork);
 
-            LapackRoutines.Zgetri(n, a, ipiv, work, lwork, out info);
+            RQ.ZGETRI(n, a, ipiv, work, lwork, out info);
         }
 
         public override void LUEstimateCondition(
@@ -73,7 +73,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             ComplexVector work = new ComplexVector(2 * n);
             RealVector rwork = new RealVector(2 * n);
 
-            LapackRoutines.Zgecon(norm, n, a, anorm, out rcond, work, rwork, out info);
+            RQ.ZGECON(norm, n, a, anorm, out rcond, work, rwork, out info);
         }
 
         #endregion
@@ -298,7 +298,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         public override void BandLUSolve(TransposeOperation trans,
             int n, int kl, int ku, int nrhs, ComplexMatrix ab, IntVector ipiv, ComplexMatrix b, out int info)
         {
-            LapackRoutines.Zgbtrs(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
+            RQ.ZGBTRS(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
         }
 
         public override void BandLUEstimateCondition(MatrixNorm norm,
