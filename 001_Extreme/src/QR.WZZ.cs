@@ -4,6 +4,7 @@ namespace Extreme
 
 	using Extreme.Collections;
 	using Extreme.Mathematics;
+	using static Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack;
 	using Extreme.Mathematics.Implementation;
 	using Extreme.Mathematics.LinearAlgebra.Implementation;
 
@@ -57,7 +58,7 @@ namespace Extreme
 			Array1D<int> isave = new Array1D<int>(3);
 			int lda = a.LeadingDimension;
 			if (ahd == null)
-				ahd = TB;
+				ahd = Cabs1;
 			Func<DoubleComplex, double> cabs1 = ahd;
 
 			// Test the input parameters.
@@ -98,27 +99,27 @@ namespace Extreme
 			while (true) {
 				// Reverse-communication loop: the estimator sets kase to request a product with
 				// inv(A) applied to work, and sets kase to 0 once ainvnm is final.
-				O(n, work.From(n), work, ref ainvnm, ref kase, isave);
+				ZLACN2(n, work.From(n), work, ref ainvnm, ref kase, isave);
 				if (kase == 0) {
 					break;
 				}
 
 				if (upper) {
 					// Multiply by inv(U**H).
-					O(MatrixTriangle.Upper, TransposeOperation.ConjugateTranspose, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scalel, rwork, out info);
+					ZLATRS(MatrixTriangle.Upper, TransposeOperation.ConjugateTranspose, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scalel, rwork, out info);
 					// After the first solve the scaling norms in rwork are already filled in, so
 					// the second solve can reuse them.
 					normin = MatrixNorm.OneNorm;
 
 					// Multiply by inv(U).
-					O(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scaleu, rwork, out info);
+					ZLATRS(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scaleu, rwork, out info);
 				} else {
 					// Multiply by inv(L).
-					O(MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scalel, rwork, out info);
+					ZLATRS(MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scalel, rwork, out info);
 					normin = MatrixNorm.OneNorm;
 
 					// Multiply by inv(L**H).
-					O(MatrixTriangle.Lower, TransposeOperation.ConjugateTranspose, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scaleu, rwork, out info);
+					ZLATRS(MatrixTriangle.Lower, TransposeOperation.ConjugateTranspose, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scaleu, rwork, out info);
 				}
 
 				// Multiply by 1/SCALE if doing so will not cause overflow.
@@ -131,7 +132,7 @@ namespace Extreme
 						return;
 					}
 
-					O(n, scale, work);
+					ZDRSCL(n, scale, work);
 				}
 			}
 

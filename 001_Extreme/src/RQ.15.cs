@@ -694,7 +694,7 @@ namespace Extreme
             eps = DLAMCH('P');
             smlnum = DLAMCH('S');
             bignum = 1 / smlnum;
-            O(ref smlnum, ref bignum);
+            Ignore(ref smlnum, ref bignum);
 
             // Thresholds near the square root of the safe range keep the norms squared during the
             // iteration from overflowing or underflowing.
@@ -741,7 +741,7 @@ namespace Extreme
                 V(MatrixTriangle.Lower, n, n, a, vl);
 
                 // Generate the orthogonal matrix in VL
-                CB(n, ilo, ihi, vl, work.From(itau), work.From(iwrk), lwork - iwrk, out ierr);
+                DORGHR(n, ilo, ihi, vl, work.From(itau), work.From(iwrk), lwork - iwrk, out ierr);
                 iwrk = itau;
 
                 // Perform QR iteration, accumulating Schur vectors in VL
@@ -765,7 +765,7 @@ namespace Extreme
                 V(MatrixTriangle.Lower, n, n, a, vr);
 
                 // Generate the orthogonal matrix in VR
-                CB(n, ilo, ihi, vr, work.From(itau), work.From(iwrk), lwork - iwrk, out ierr);
+                DORGHR(n, ilo, ihi, vr, work.From(itau), work.From(iwrk), lwork - iwrk, out ierr);
                 iwrk = itau;
 
                 // Perform QR iteration, accumulating Schur vectors in VR
