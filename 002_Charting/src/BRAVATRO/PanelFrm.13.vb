@@ -47,7 +47,7 @@ Partial Public Class PanelFrm
     End Sub
 
 
-    Private Sub HandleEditMenuClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub HandleEditMenuClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cMnuPanelUndo.Click, cMnuPanelRedo.Click, cMnuPanelCut.Click, cMnuPanelCopy.Click, cMnuPanelPaste.Click, cMnuPanelAutoSum.Click, cMnuPanelReset.Click
         Dim save_clp As FarPoint.Win.Spread.UndoRedo.ClipboardCutUndoAction
         Dim load_clp As FarPoint.Win.Spread.UndoRedo.ClipboardPasteUndoAction
         Dim autoSum As Charting.SelectionUndoAction3
@@ -99,7 +99,7 @@ Partial Public Class PanelFrm
     End Sub
 
 
-    Private Sub HandleEditMenuOpening(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub HandleEditMenuOpening(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Context_Edit_Spreadsheet.Opening
         ' The editor's text undo has no redo, so Redo, AutoSum and their separator are hidden
         ' while editing.
         If Spreadsheet(_sheetIndex).EditMode Then

@@ -83,13 +83,13 @@ Partial Public NotInheritable Class PanelFrm
         ElseIf keyData = Keys.Tab Or keyData = (Keys.LButton Or _
         Keys.Back Or Keys.Shift) Then
             LayoutFlag = True
-            If NotesTextBox.Focused Then
+            If RichTextBox_Notes.Focused Then
                 ' When ModeFlagD is True, the notes editor keeps the Tab key for itself.
                 If ModeFlagD = False Then
                     If keyData = Keys.Tab Then
                         TabButton_Tab.Focus()
                     Else
-                        SelectNextControl(NotesTextBox, False, True, True, True)
+                        SelectNextControl(RichTextBox_Notes, False, True, True, True)
                     End If
                     processed = True
                 End If

@@ -37,7 +37,7 @@ Partial Public NotInheritable Class PanelFrm
         Dim m As ToolStripMenuItem
         Dim k As Integer
         With f
-            For Each m In .MenuStrip1.Items
+            For Each m In .MenuBar.Items
                 ' MenuPanel is skipped here. It is only disabled for other panels, in the Else
                 ' branch below.
                 If m.Name <> MenuPanel.Name Then
@@ -104,7 +104,7 @@ Partial Public NotInheritable Class PanelFrm
         Dim tstring As String
         Dim PId As String
         Dim y As Integer
-        MenuStrip1.ImageScalingSize = New Size(16, 16)
+        MenuBar.ImageScalingSize = New Size(16, 16)
         'For the File menu:
         AddHandler Menu_File_InputData.Click, AddressOf OnMainMenuClick
         AddHandler Menu_File_Open.Click, AddressOf OnMainMenuClick
