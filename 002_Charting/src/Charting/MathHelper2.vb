@@ -1,0 +1,633 @@
+Option Strict Off
+Option Explicit On
+
+Namespace Charting
+    ''' <summary>
+    ''' Probability distributions used by the analyses: normal, t, chi-square, F, beta, gamma,
+    ''' noncentral t, the life-data distributions and a few exact test distributions. Cumulative
+    ''' functions give the lower tail P(X &lt;= x); inverse functions take a lower-tail probability.
+    ''' </summary>
+    Module MathHelper2
+
+        Private Const Eps As Double = 0.000000000000001
+        Private Const TinyValue As Double = 1.0E-300
+
+#Region "Gamma and beta functions"
+
+        ''' <summary>ln Γ(x) for x &gt; 0 (Lanczos approximation, g = 7).</summary>
+        Public Function LogGamma(ByVal x As Double) As Double
+            Static coef() As Double = {0.99999999999980993, 676.5203681218851, -1259.1392167224028, _
+                771.32342877765313, -176.61502916214059, 12.507343278686905, _
+                -0.13857109526572012, 0.0000099843695780195716, 0.00000015056327351493116}
+            If x < 0.5 Then
+                ' Reflection: Γ(x)Γ(1-x) = π / sin(πx)
+                Return Math.Log(Math.PI / Math.Abs(Math.Sin(Math.PI * x))) - LogGamma(1.0 - x)
+            End If
+            x -= 1.0
+            Dim a As Double = coef(0)
+            Dim t As Double = x + 7.5
+            For i As Integer = 1 To 8
+                a += coef(i) / (x + i)
+            Next
+            Return 0.5 * Math.Log(2 * Math.PI) + (x + 0.5) * Math.Log(t) - t + Math.Log(a)
+        End Function
+
+        ''' <summary>Γ(x).</summary>
+        Public Function GammaFunction(ByVal x As Double) As Double
+            If x <= 0 AndAlso x = Math.Floor(x) Then Return -1.7E+308
+            Dim g As Double = Math.Exp(LogGamma(x))
+            If x < 0 AndAlso (CLng(Math.Floor(x)) Mod 2) <> 0 Then g = -g
+            Return g
+        End Function
+
+        ''' <summary>Trigamma ψ'(x), the second derivative of ln Γ(x).</summary>
+        Public Function Trigamma(ByVal x As Double) As Double
+            Dim result As Double = 0
+            If x <= 0 AndAlso x = Math.Floor(x) Then Return -1.7E+308
+            While x < 6
+                result += 1.0 / (x * x)
+                x += 1.0
+            End While
+            Dim y As Double = 1.0 / (x * x)
+            result += 1.0 / x + y / 2.0 + y / x * (1.0 / 6.0 - y * (1.0 / 30.0 - y * (1.0 / 42.0 - y / 30.0)))
+            Return result
+        End Function
+
+        ''' <summary>Regularized lower incomplete gamma P(a, x).</summary>
+        Private Function GammaP(ByVal a As Double, ByVal x As Double) As Double
+            If x <= 0 Then Return 0
+            If x < a + 1 Then
+                Return GammaSeries(a, x)
+            Else
+                Return 1.0 - GammaContinued(a, x)
+            End If
+        End Function
+
+        ''' <summary>Regularized upper incomplete gamma Q(a, x) = 1 - P(a, x).</summary>
+        Private Function GammaQ(ByVal a As Double, ByVal x As Double) As Double
+            If x <= 0 Then Return 1
+            If x < a + 1 Then
+                Return 1.0 - GammaSeries(a, x)
+            Else
+                Return GammaContinued(a, x)
+            End If
+        End Function
+
+        Private Function GammaSeries(ByVal a As Double, ByVal x As Double) As Double
+            Dim ap As Double = a
+            Dim del As Double = 1.0 / a
+            Dim sum As Double = del
+            For n As Integer = 1 To 10000
+                ap += 1
+                del *= x / ap
+                sum += del
+                If Math.Abs(del) < Math.Abs(sum) * Eps Then Exit For
+            Next
+            Return sum * Math.Exp(-x + a * Math.Log(x) - LogGamma(a))
+        End Function
+
+        Private Function GammaContinued(ByVal a As Double, ByVal x As Double) As Double
+            Dim b As Double = x + 1 - a
+            Dim c As Double = 1.0 / TinyValue
+            Dim d As Double = 1.0 / b
+            Dim h As Double = d
+            For i As Integer = 1 To 10000
+                Dim an As Double = -i * (i - a)
+                b += 2
+                d = an * d + b
+                If Math.Abs(d) < TinyValue Then d = TinyValue
+                c = b + an / c
+                If Math.Abs(c) < TinyValue Then c = TinyValue
+                d = 1.0 / d
+                Dim del As Double = d * c
+                h *= del
+                If Math.Abs(del - 1) < Eps Then Exit For
+            Next
+            Return Math.Exp(-x + a * Math.Log(x) - LogGamma(a)) * h
+        End Function
+
+        ''' <summary>Regularized incomplete beta I_x(a, b).</summary>
+        Public Function IncompleteBeta(ByVal x As Double, ByVal a As Double, ByVal b As Double) As Double
+            If x <= 0 Then Return 0
+            If x >= 1 Then Return 1
+            Dim bt As Double = Math.Exp(LogGamma(a + b) - LogGamma(a) - LogGamma(b) + a * Math.Log(x) + b * Math.Log(1 - x))
+            If x < (a + 1) / (a + b + 2) Then
+                Return bt * BetaContinued(x, a, b) / a
+            Else
+                Return 1.0 - bt * BetaContinued(1 - x, b, a) / b
+            End If
+        End Function
+
+        Private Function BetaContinued(ByVal x As Double, ByVal a As Double, ByVal b As Double) As Double
+            Dim qab As Double = a + b
+            Dim qap As Double = a + 1
+            Dim qam As Double = a - 1
+            Dim c As Double = 1
+            Dim d As Double = 1 - qab * x / qap
+            If Math.Abs(d) < TinyValue Then d = TinyValue
+            d = 1 / d
+            Dim h As Double = d
+            For m As Integer = 1 To 10000
+                Dim m2 As Integer = 2 * m
+                Dim aa As Double = m * (b - m) * x / ((qam + m2) * (a + m2))
+                d = 1 + aa * d
+                If Math.Abs(d) < TinyValue Then d = TinyValue
+                c = 1 + aa / c
+                If Math.Abs(c) < TinyValue Then c = TinyValue
+                d = 1 / d
+                h *= d * c
+                aa = -(a + m) * (qab + m) * x / ((a + m2) * (qap + m2))
+                d = 1 + aa * d
+                If Math.Abs(d) < TinyValue Then d = TinyValue
+                c = 1 + aa / c
+                If Math.Abs(c) < TinyValue Then c = TinyValue
+                d = 1 / d
+                Dim del As Double = d * c
+                h *= del
+                If Math.Abs(del - 1) < Eps Then Exit For
+            Next
+            Return h
+        End Function
+
+        ''' <summary>The x with I_x(a, b) = p.</summary>
+        Public Function InverseIncompleteBeta(ByVal p As Double, ByVal a As Double, ByVal b As Double) As Double
+            If p <= 0 Then Return 0
+            If p >= 1 Then Return 1
+            Dim lo As Double = 0, hi As Double = 1
+            Dim x As Double = a / (a + b)
+            For i As Integer = 1 To 300
+                Dim f As Double = IncompleteBeta(x, a, b) - p
+                If Math.Abs(f) < 0.000000000000001 Then Exit For
+                If f < 0 Then lo = x Else hi = x
+                ' Newton step on the beta density, kept inside the bracket
+                Dim dens As Double = Math.Exp((a - 1) * Math.Log(x) + (b - 1) * Math.Log(1 - x) + LogGamma(a + b) - LogGamma(a) - LogGamma(b))
+                Dim xn As Double = x - f / dens
+                If Double.IsNaN(xn) OrElse xn <= lo OrElse xn >= hi Then xn = (lo + hi) / 2
+                If Math.Abs(xn - x) < 0.0000000000000001 Then x = xn : Exit For
+                x = xn
+            Next
+            Return x
+        End Function
+
+        ''' <summary>Finds x in [lo, hi] with cdf(x) = p for a nondecreasing cdf (bisection).</summary>
+        Private Function InvertCdf(ByVal cdf As Func(Of Double, Double), ByVal p As Double, ByVal lo As Double, ByVal hi As Double) As Double
+            For i As Integer = 1 To 400
+                Dim mid As Double = (lo + hi) / 2
+                If mid = lo OrElse mid = hi Then Exit For
+                If cdf(mid) < p Then lo = mid Else hi = mid
+            Next
+            Return (lo + hi) / 2
+        End Function
+
+#End Region
+
+#Region "Normal distribution"
+
+        ''' <summary>Standard normal lower tail Φ(z).</summary>
+        Public Function NormalCdf(ByVal z As Double) As Double
+            If z = -1.7E+308 Then Return 0
+            Dim h As Double = z * z / 2
+            If z < 0 Then
+                Return 0.5 * GammaQ(0.5, h)
+            Else
+                Return 0.5 + 0.5 * GammaP(0.5, h)
+            End If
+        End Function
+
+        ''' <summary>Standard normal lower tail Φ(z) (same as NormalCdf).</summary>
+        Public Function NormalProbability(ByVal z As Double) As Double
+            Return NormalCdf(z)
+        End Function
+
+        ''' <summary>Standard normal lower tail Φ(z) (same as NormalCdf).</summary>
+        Public Function NormalProb(ByVal z As Double) As Double
+            Return NormalCdf(z)
+        End Function
+
+        ''' <summary>Standard normal lower tail Φ(z) (same as NormalCdf).</summary>
+        Public Function zprob(ByVal z As Double) As Double
+            Return NormalCdf(z)
+        End Function
+
+        ''' <summary>Standard normal lower tail Φ(z) (same as NormalCdf).</summary>
+        Public Function Normal(ByVal z As Double) As Double
+            Return NormalCdf(z)
+        End Function
+
+        ''' <summary>Standard normal density φ(z).</summary>
+        Public Function NormalDensity(ByVal z As Double) As Double
+            Return Math.Exp(-z * z / 2) / Math.Sqrt(2 * Math.PI)
+        End Function
+
+        ''' <summary>The standard normal quantile z with Φ(z) = p (Acklam's start, one Halley step).</summary>
+        Public Function InverseNormal(ByVal p As Double) As Double
+            If p <= 0 Then Return -1.0E+300
+            If p >= 1 Then Return 1.0E+300
+            Static a() As Double = {-39.696830286653757, 220.9460984245205, -275.92851044696869, 138.357751867269, -30.66479806614716, 2.5066282774592392}
+            Static b() As Double = {-54.476098798224058, 161.58583685804089, -155.69897985988661, 66.80131188771972, -13.280681552885721}
+            Static c() As Double = {-0.0077848940024302926, -0.32239645804113648, -2.4007582771618381, -2.5497325393437338, 4.3746641414649678, 2.9381639826987831}
+            Static d() As Double = {0.0077846957090414622, 0.32246712907003983, 2.445134137142996, 3.7544086619074162}
+            Dim q, r, x As Double
+            If p < 0.02425 Then
+                q = Math.Sqrt(-2 * Math.Log(p))
+                x = (((((c(0) * q + c(1)) * q + c(2)) * q + c(3)) * q + c(4)) * q + c(5)) / ((((d(0) * q + d(1)) * q + d(2)) * q + d(3)) * q + 1)
+            ElseIf p <= 1 - 0.02425 Then
+                q = p - 0.5
+                r = q * q
+                x = (((((a(0) * r + a(1)) * r + a(2)) * r + a(3)) * r + a(4)) * r + a(5)) * q / (((((b(0) * r + b(1)) * r + b(2)) * r + b(3)) * r + b(4)) * r + 1)
+            Else
+                q = Math.Sqrt(-2 * Math.Log(1 - p))
+                x = -(((((c(0) * q + c(1)) * q + c(2)) * q + c(3)) * q + c(4)) * q + c(5)) / ((((d(0) * q + d(1)) * q + d(2)) * q + d(3)) * q + 1)
+            End If
+            ' Halley refinement
+            Dim e As Double = NormalCdf(x) - p
+            Dim u As Double = e * Math.Sqrt(2 * Math.PI) * Math.Exp(x * x / 2)
+            x = x - u / (1 + x * u / 2)
+            Return x
+        End Function
+
+        ''' <summary>Normal quantile (same as InverseNormal); callers take Math.Abs for a critical value.</summary>
+        Public Function ToAbsoluteValue(ByVal p As Double) As Double
+            Return InverseNormal(p)
+        End Function
+
+        ''' <summary>Normal quantile (same as InverseNormal).</summary>
+        Public Function Normal_Inverse(ByVal p As Double) As Double
+            Return InverseNormal(p)
+        End Function
+
+#End Region
+
+#Region "t, chi-square and F"
+
+        ''' <summary>Student t lower tail P(T &lt;= t) with df degrees of freedom.</summary>
+        Public Function TCdf(ByVal t As Double, ByVal df As Double) As Double
+            If df <= 0 Then Return 0
+            Dim tail As Double = 0.5 * IncompleteBeta(df / (df + t * t), df / 2, 0.5)
+            If t > 0 Then Return 1 - tail Else Return tail
+        End Function
+
+        ''' <summary>Student t lower tail (same as TCdf).</summary>
+        Public Function tprob(ByVal t As Double, ByVal df As Double) As Double
+            Return TCdf(t, df)
+        End Function
+
+        ''' <summary>Student t lower tail (same as TCdf).</summary>
+        Public Function ProbT(ByVal t As Double, ByVal df As Double) As Double
+            Return TCdf(t, df)
+        End Function
+
+        ''' <summary>Student t lower tail (same as TCdf).</summary>
+        Public Function TDist(ByVal t As Double, ByVal df As Double) As Double
+            Return TCdf(t, df)
+        End Function
+
+        ''' <summary>Student t lower tail (same as TCdf).</summary>
+        Public Function TDistribution(ByVal t As Double, ByVal df As Double) As Double
+            Return TCdf(t, df)
+        End Function
+
+        ''' <summary>Student t lower tail (same as TCdf).</summary>
+        Public Function TDistributionProbability(ByVal t As Double, ByVal df As Double) As Double
+            Return TCdf(t, df)
+        End Function
+
+        ''' <summary>The t quantile with P(T &lt;= t) = p.</summary>
+        Public Function InverseT(ByVal p As Double, ByVal df As Double) As Double
+            If p <= 0 Then Return -1.0E+300
+            If p >= 1 Then Return 1.0E+300
+            If p = 0.5 Then Return 0
+            Dim tail As Double = Math.Min(p, 1 - p)
+            Dim x As Double = InverseIncompleteBeta(2 * tail, df / 2, 0.5)
+            Dim t As Double = Math.Sqrt(df * (1 - x) / x)
+            If p < 0.5 Then Return -t Else Return t
+        End Function
+
+        ''' <summary>t quantile (same as InverseT).</summary>
+        Public Function tinv(ByVal p As Double, ByVal df As Double) As Double
+            Return InverseT(p, df)
+        End Function
+
+        ''' <summary>t quantile (same as InverseT).</summary>
+        Public Function TInverse(ByVal p As Double, ByVal df As Double) As Double
+            Return InverseT(p, df)
+        End Function
+
+        ''' <summary>t quantile (same as InverseT); callers take Math.Abs for a critical value.</summary>
+        Public Function TCrit(ByVal p As Double, ByVal df As Double) As Double
+            Return InverseT(p, df)
+        End Function
+
+        ''' <summary>t quantile (same as InverseT).</summary>
+        Public Function TQuantile(ByVal p As Double, ByVal df As Double) As Double
+            Return InverseT(p, df)
+        End Function
+
+        ''' <summary>Chi-square lower tail P(X &lt;= x) with df degrees of freedom.</summary>
+        Public Function Evaluate(ByVal x As Double, ByVal df As Double) As Double
+            If x <= 0 OrElse df <= 0 Then Return 0
+            Return GammaP(df / 2, x / 2)
+        End Function
+
+        ''' <summary>Chi-square lower tail (same as Evaluate).</summary>
+        Public Function ChiSquareCdf(ByVal x As Double, ByVal df As Double) As Double
+            Return Evaluate(x, df)
+        End Function
+
+        ''' <summary>The chi-square quantile with P(X &lt;= x) = p.</summary>
+        Public Function InverseChiSquare(ByVal p As Double, ByVal df As Double) As Double
+            If p <= 0 OrElse df <= 0 Then Return 0
+            Dim hi As Double = Math.Max(1, df)
+            While Evaluate(hi, df) < p AndAlso hi < 1.0E+300
+                hi *= 2
+            End While
+            Return InvertCdf(Function(v) Evaluate(v, df), p, 0, hi)
+        End Function
+
+        ''' <summary>F lower tail P(F &lt;= f) with df1 and df2 degrees of freedom.</summary>
+        Public Function FProb(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
+            If f <= 0 OrElse df1 <= 0 OrElse df2 <= 0 Then Return 0
+            Return IncompleteBeta(df1 * f / (df1 * f + df2), df1 / 2, df2 / 2)
+        End Function
+
+        ''' <summary>F lower tail (same as FProb).</summary>
+        Public Function FProbability(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
+            Return FProb(f, df1, df2)
+        End Function
+
+        ''' <summary>F lower tail (same as FProb).</summary>
+        Public Function FDist(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
+            Return FProb(f, df1, df2)
+        End Function
+
+        ''' <summary>F lower tail (same as FProb).</summary>
+        Public Function FCumulative(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
+            Return FProb(f, df1, df2)
+        End Function
+
+        ''' <summary>F lower tail (same as FProb).</summary>
+        Public Function ProbF(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
+            Return FProb(f, df1, df2)
+        End Function
+
+        ''' <summary>The F quantile with P(F &lt;= f) = p.</summary>
+        Public Function FInverse(ByVal p As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
+            If p <= 0 Then Return 0
+            If p >= 1 Then Return 1.0E+300
+            Dim x As Double = InverseIncompleteBeta(p, df1 / 2, df2 / 2)
+            If x >= 1 Then Return 1.0E+300
+            Return df2 * x / (df1 * (1 - x))
+        End Function
+
+        ''' <summary>
+        ''' F quantile (same as FInverse). The confidence limits of a standardized ratio call it
+        ''' with a very large second df, where it gives a chi-square quantile divided by df1.
+        ''' </summary>
+        Public Function BinomialQuantile(ByVal p As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
+            Return FInverse(p, df1, df2)
+        End Function
+
+#End Region
+
+#Region "Noncentral t and power"
+
+        ''' <summary>Noncentral t lower tail P(T &lt;= t) with df and noncentrality delta (AS 243).</summary>
+        Public Function NoncentralTCdf(ByVal t As Double, ByVal df As Double, ByVal delta As Double) As Double
+            If df <= 0 Then Return 0
+            If delta = 0 Then Return TCdf(t, df)
+            Dim negative As Boolean = t < 0
+            Dim tt As Double = t, del As Double = delta
+            If negative Then
+                tt = -t
+                del = -delta
+            End If
+            Dim x As Double = tt * tt / (tt * tt + df)
+            Dim tnc As Double = 0
+            If x > 0 Then
+                Dim lambda As Double = del * del
+                Dim p As Double = 0.5 * Math.Exp(-0.5 * lambda)
+                Dim q As Double = Math.Sqrt(2 / Math.PI) * p * del
+                Dim s As Double = 0.5 - p
+                Dim a As Double = 0.5
+                Dim b As Double = 0.5 * df
+                Dim rxb As Double = Math.Pow(1 - x, b)
+                Dim albeta As Double = 0.5 * Math.Log(Math.PI) + LogGamma(b) - LogGamma(0.5 + b)
+                Dim xodd As Double = IncompleteBeta(x, a, b)
+                Dim godd As Double = 2 * rxb * Math.Exp(a * Math.Log(x) - albeta)
+                Dim xeven As Double = 1 - rxb
+                Dim geven As Double = b * x * rxb
+                tnc = p * xodd + q * xeven
+                For en As Integer = 1 To 2000
+                    a += 1
+                    xodd -= godd
+                    xeven -= geven
+                    godd *= x * (a + b - 1) / a
+                    geven *= x * (a + b - 0.5) / (a + 0.5)
+                    p *= lambda / (2 * en)
+                    q *= lambda / (2 * en + 1)
+                    s -= p
+                    tnc += p * xodd + q * xeven
+                    If s <= 0 AndAlso en > 1 Then Exit For
+                    If Math.Abs(2 * s * (xodd - godd)) < 0.000000000001 Then Exit For
+                Next
+            End If
+            tnc += NormalCdf(-del)
+            If negative Then tnc = 1 - tnc
+            If tnc < 0 Then tnc = 0
+            If tnc > 1 Then tnc = 1
+            Return tnc
+        End Function
+
+        ''' <summary>The noncentral t quantile with P(T &lt;= t) = p.</summary>
+        Public Function InverseNoncentralT(ByVal p As Double, ByVal df As Double, ByVal delta As Double) As Double
+            If p <= 0 Then Return -1.0E+300
+            If p >= 1 Then Return 1.0E+300
+            Dim lo As Double = delta - 10, hi As Double = delta + 10
+            While NoncentralTCdf(lo, df, delta) > p AndAlso lo > -1.0E+100
+                lo = delta - 2 * (delta - lo)
+            End While
+            While NoncentralTCdf(hi, df, delta) < p AndAlso hi < 1.0E+100
+                hi = delta + 2 * (hi - delta)
+            End While
+            Return InvertCdf(Function(v) NoncentralTCdf(v, df, delta), p, lo, hi)
+        End Function
+
+        ''' <summary>
+        ''' Power of a t test at level alpha, taking the observed t value as the noncentrality.
+        ''' kind 0: two-sided, 1: lower one-sided (H1: less), 2: upper one-sided (H1: greater).
+        ''' </summary>
+        Public Function PowerT(ByVal kind As Integer, ByVal tValue As Double, ByVal df As Double, ByVal alpha As Double) As Double
+            If df <= 0 OrElse alpha <= 0 OrElse alpha >= 1 Then Return 0
+            Dim crit As Double
+            Select Case kind
+                Case 0
+                    crit = InverseT(1 - alpha / 2, df)
+                    Return 1 - NoncentralTCdf(crit, df, tValue) + NoncentralTCdf(-crit, df, tValue)
+                Case 1
+                    crit = InverseT(1 - alpha, df)
+                    Return NoncentralTCdf(-crit, df, tValue)
+                Case Else
+                    crit = InverseT(1 - alpha, df)
+                    Return 1 - NoncentralTCdf(crit, df, tValue)
+            End Select
+        End Function
+
+        ''' <summary>Power of a t test (same as PowerT).</summary>
+        Public Function Equal2Pow(ByVal kind As Integer, ByVal tValue As Double, ByVal df As Double, ByVal alpha As Double) As Double
+            Return PowerT(kind, tValue, df, alpha)
+        End Function
+
+        ''' <summary>Power of a t test (same as PowerT).</summary>
+        Public Function TPower(ByVal kind As Integer, ByVal tValue As Double, ByVal df As Double, ByVal alpha As Double) As Double
+            Return PowerT(kind, tValue, df, alpha)
+        End Function
+
+#End Region
+
+#Region "Life-data distributions"
+
+        ''' <summary>Exponential lower tail 1 - exp(-z) of a standardized value z.</summary>
+        Public Function ExpCDF(ByVal z As Double) As Double
+            If z <= 0 Then Return 0
+            Return 1 - Math.Exp(-z)
+        End Function
+
+        ''' <summary>Smallest extreme value lower tail 1 - exp(-exp(z)).</summary>
+        Public Function ExtremeValue(ByVal z As Double) As Double
+            If z > 700 Then Return 1
+            Return 1 - Math.Exp(-Math.Exp(z))
+        End Function
+
+        ''' <summary>Smallest extreme value quantile ln(-ln(1 - p)) (the Weibull plotting scale).</summary>
+        Public Function InverseExtremeValue(ByVal p As Double) As Double
+            Return Math.Log(-Math.Log(1 - p))
+        End Function
+
+        ''' <summary>Smallest extreme value quantile (same as InverseExtremeValue).</summary>
+        Public Function InverseCdf(ByVal p As Double) As Double
+            Return InverseExtremeValue(p)
+        End Function
+
+        ''' <summary>Logistic lower tail 1 / (1 + exp(-z)).</summary>
+        Public Function LogisticCdf(ByVal z As Double) As Double
+            Return 1 / (1 + Math.Exp(-z))
+        End Function
+
+        ''' <summary>Logistic quantile ln(p / (1 - p)).</summary>
+        Public Function Inverse_LogisticDist(ByVal p As Double) As Double
+            Return Math.Log(p / (1 - p))
+        End Function
+
+        ''' <summary>The p quantile of a Weibull with the given shape and unit scale: (-ln(1 - p))^(1/shape).</summary>
+        Public Function FindQuantileWeibull(ByVal p As Double, ByVal shape As Double) As Double
+            Return Math.Pow(-Math.Log(1 - p), 1 / shape)
+        End Function
+
+        ''' <summary>Lognormal lower tail Φ(ln x) of the standard lognormal.</summary>
+        Public Function LogNormalFunction(ByVal x As Double) As Double
+            If x <= 0 Then Return 0
+            Return NormalCdf(Math.Log(x))
+        End Function
+
+        ''' <summary>Density of the standard lognormal at x.</summary>
+        Public Function LogNormalDensity(ByVal x As Double) As Double
+            If x <= 0 Then Return 0
+            Return NormalDensity(Math.Log(x)) / x
+        End Function
+
+#End Region
+
+#Region "Exact test distributions"
+
+        ''' <summary>P(X1 = x1) P(X2 = x2) for independent binomials X1 ~ B(n1, p1) and X2 ~ B(n2, p2).</summary>
+        Public Function GR_PMF2(ByVal x1 As Double, ByVal x2 As Double, ByVal n1 As Double, ByVal n2 As Double, ByVal p1 As Double, ByVal p2 As Double) As Double
+            Return BinomialPmf(x1, n1, p1) * BinomialPmf(x2, n2, p2)
+        End Function
+
+        Private Function BinomialPmf(ByVal x As Double, ByVal n As Double, ByVal p As Double) As Double
+            If x < 0 OrElse x > n Then Return 0
+            If p <= 0 Then Return If(x = 0, 1.0, 0.0)
+            If p >= 1 Then Return If(x = n, 1.0, 0.0)
+            Return Math.Exp(LogGamma(n + 1) - LogGamma(x + 1) - LogGamma(n - x + 1) + x * Math.Log(p) + (n - x) * Math.Log(1 - p))
+        End Function
+
+        ''' <summary>
+        ''' Exact two-sample Kolmogorov-Smirnov probability P(D &gt;= d) for samples of n1 and n2,
+        ''' counting the lattice paths that stay within the distance d.
+        ''' </summary>
+        Public Function KolmogorovSmirnovProb(ByVal n1 As Double, ByVal n2 As Double, ByVal d As Double) As Double
+            Dim m As Integer = CInt(n1), n As Integer = CInt(n2)
+            If m <= 0 OrElse n <= 0 Then Return 1
+            d = Math.Abs(d) - 0.0000001
+            If d <= 0 Then Return 1
+            ' u(j) holds the share of paths to (i, j), scaled to avoid overflow
+            Dim u(n) As Double
+            For j As Integer = 0 To n
+                u(j) = If(j / n > d, 0.0, 1.0)
+            Next
+            For i As Integer = 1 To m
+                Dim w As Double = i / (i + n)
+                If i / m > d Then u(0) = 0 Else u(0) = w * u(0)
+                For j As Integer = 1 To n
+                    If Math.Abs(i / m - j / n) > d Then
+                        u(j) = 0
+                    Else
+                        u(j) = w * u(j) + u(j - 1)
+                    End If
+                Next
+            Next
+            Dim p As Double = 1 - u(n)
+            If p < 0 Then p = 0
+            Return p
+        End Function
+
+        ''' <summary>
+        ''' P(R &lt;= r) for the sample correlation of n bivariate normal pairs with population
+        ''' correlation rho, integrating the exact density (hypergeometric form).
+        ''' </summary>
+        Public Function CorrelationProbability(ByVal r As Double, ByVal n As Double, ByVal rho As Double) As Double
+            If n < 3 Then Return 0.5
+            If r <= -1 Then Return 0
+            If r >= 1 Then Return 1
+            If rho >= 1 Then Return 0
+            If rho <= -1 Then Return 1
+            ' r = sin(phi): the (1 - r^2)^((n-4)/2) dr factor becomes cos(phi)^(n-3) dphi
+            Dim top As Double = Math.Asin(r)
+            Dim bottom As Double = -Math.PI / 2
+            Dim steps As Integer = 2000
+            Dim h As Double = (top - bottom) / steps
+            Dim logc As Double = Math.Log(n - 2) + LogGamma(n - 1) - 0.5 * Math.Log(2 * Math.PI) - LogGamma(n - 0.5) + (n - 1) / 2 * Math.Log(1 - rho * rho)
+            Dim sum As Double = 0
+            For i As Integer = 0 To steps
+                Dim phi As Double = bottom + i * h
+                Dim v As Double = CorrelationIntegrand(phi, n, rho, logc)
+                Dim w As Double = If(i = 0 OrElse i = steps, 1.0, If(i Mod 2 = 1, 4.0, 2.0))
+                sum += w * v
+            Next
+            Dim p As Double = sum * h / 3
+            If p < 0 Then p = 0
+            If p > 1 Then p = 1
+            Return p
+        End Function
+
+        Private Function CorrelationIntegrand(ByVal phi As Double, ByVal n As Double, ByVal rho As Double, ByVal logc As Double) As Double
+            Dim c As Double = Math.Max(Math.Cos(phi), 0.0)
+            Dim r As Double = Math.Sin(phi)
+            Return Math.Exp(logc - (n - 1.5) * Math.Log(1 - rho * r)) * Math.Pow(c, n - 3) * Hypergeometric((1 + rho * r) / 2, n - 0.5)
+        End Function
+
+        ''' <summary>Gauss series 2F1(1/2, 1/2; c; y) for 0 &lt;= y &lt; 1.</summary>
+        Private Function Hypergeometric(ByVal y As Double, ByVal c As Double) As Double
+            Dim term As Double = 1, sum As Double = 1
+            For k As Integer = 0 To 20000
+                term *= (k + 0.5) * (k + 0.5) / ((c + k) * (k + 1)) * y
+                sum += term
+                If term < sum * 0.000000000001 Then Exit For
+            Next
+            Return sum
+        End Function
+
+#End Region
+
+    End Module
+End Namespace
