@@ -100,3 +100,38 @@ Public Class NumberEntryTests
         Assert.Equal("X", errorMsg)
     End Sub
 End Class
+
+Public Class PanelDependenceTests
+    <Fact>
+    Public Sub OptionsListTheItemsTheySwitchOn()
+        Dim A(3) As SharedTypes.PanelObjType
+        For i As Integer = 0 To 3
+            A(i).MParent = 5
+            ReDim A(i).Parent(A(i).MParent)
+        Next
+        Dim text As String = "2" & StringTable.Lookup(34324) & StringTable.Lookup(220665) & "3 x"
+        ParameterParser.StoreReps(text, 1, A)
+        Assert.Equal(2, A(1).NChild)
+        Assert.Equal(1, A(1).ChildIndex(2).NItem)
+        Assert.Equal(CShort(3), A(1).ChildIndex(2).Item(1).Index)
+        Assert.Equal(1, A(3).NParent)
+        Assert.Equal(CShort(1), A(3).Parent(1).Index)
+        Assert.Equal(2, A(3).Parent(1).Enabled)
+    End Sub
+End Class
+
+Public Class CriticalBoundsTests
+    <Fact>
+    Public Sub TwoSidedTBoundsUseTheTQuantile()
+        Dim options As New SharedTypes.LargeOptionsType
+        options.TailType = 3
+        options.UseNormal = 0
+        options.EqualVariances = 1
+        Dim alpha As Double = 0.05, tailAlpha, df, critical, lower, upper As Double
+        Dim n1 As Double = 6, n2 As Double = 6, sd1 As Double = 1, sd2 As Double = 1, se As Double = 2
+        HypothesisMath.ComputeCriticalBounds(alpha, tailAlpha, n1, n2, df, critical, lower, upper, sd1, sd2, se, options)
+        Assert.Equal(10.0, df)
+        Assert.Equal(-2.228 * 2, lower, 2)
+        Assert.Equal(2.228 * 2, upper, 2)
+    End Sub
+End Class

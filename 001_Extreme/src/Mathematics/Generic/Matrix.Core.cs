@@ -10,6 +10,22 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
     partial class LinearOperator<T>
     {
         /// <summary>
+        /// result = this * vector; a new vector when <paramref name="result"/> is <c>null</c>.
+        /// </summary>
+        public Vector<T> MultiplyInto(Vector<T> vector, Vector<T> result)
+        {
+            return MultiplyInto(this, TransposeOperation.None, vector, result);
+        }
+
+        /// <summary>
+        /// result = op(this) * vector, where op is set by <paramref name="transpose"/>.
+        /// </summary>
+        public Vector<T> MultiplyInto(TransposeOperation transpose, Vector<T> vector, Vector<T> result)
+        {
+            return MultiplyInto(this, transpose, vector, result);
+        }
+
+        /// <summary>
         /// Which operand of an operation the shape of the result follows.
         /// </summary>
         internal enum ResultKind
@@ -205,6 +221,80 @@ namespace Extreme.Mathematics.Generic
         public static BandMatrix<T> CreateBanded(int rowCount, int columnCount, int lowerBandwidth, int upperBandwidth)
         {
             return new BandMatrix<T>(rowCount, columnCount, lowerBandwidth, upperBandwidth);
+        }
+
+        /// <summary>
+        /// Creates a matrix whose elements all have the given value, which cannot be changed.
+        /// </summary>
+        public static ConstantMatrix<T> CreateConstant(int rowCount, int columnCount, T value)
+        {
+            return new ConstantMatrix<T>(rowCount, columnCount, value);
+        }
+
+        /// <summary>
+        /// Creates a Hermitian matrix of zeros.
+        /// </summary>
+        public static HermitianMatrix<T> CreateHermitian(int dimension)
+        {
+            return new HermitianMatrix<T>(dimension);
+        }
+
+        /// <summary>
+        /// Creates a Hermitian matrix from the given triangle of a column-major array.
+        /// </summary>
+        public static HermitianMatrix<T> CreateHermitian(int dimension, T[] values, MatrixTriangle storedTriangle)
+        {
+            return new HermitianMatrix<T>(dimension, values, storedTriangle);
+        }
+
+        /// <summary>
+        /// Creates an upper triangular band matrix with <paramref name="bandwidth"/> diagonals
+        /// above the main diagonal.
+        /// </summary>
+        public static BandMatrix<T> CreateUpperBanded(int rowCount, int columnCount, int bandwidth, MatrixDiagonal diagonalMode)
+        {
+            return new BandMatrix<T>(MatrixTriangle.Upper, rowCount, columnCount, bandwidth, diagonalMode);
+        }
+
+        /// <summary>
+        /// Creates a lower triangular band matrix with <paramref name="bandwidth"/> diagonals
+        /// below the main diagonal.
+        /// </summary>
+        public static BandMatrix<T> CreateLowerBanded(int rowCount, int columnCount, int bandwidth, MatrixDiagonal diagonalMode)
+        {
+            return new BandMatrix<T>(MatrixTriangle.Lower, rowCount, columnCount, bandwidth, diagonalMode);
+        }
+
+        /// <summary>
+        /// Creates a symmetric band matrix with <paramref name="bandwidth"/> diagonals on each side
+        /// of the main diagonal.
+        /// </summary>
+        public static BandMatrix<T> CreateSymmetricBanded(int dimension, int bandwidth)
+        {
+            return new BandMatrix<T>(dimension, bandwidth);
+        }
+
+        /// <summary>
+        /// result = factor * matrix; a new dense matrix when <paramref name="result"/> is
+        /// <c>null</c>.
+        /// </summary>
+        public static Matrix<T> MultiplyInto(T factor, Matrix<T> matrix, Matrix<T> result)
+        {
+            if (ReferenceEquals(matrix, null))
+                throw new ArgumentNullException("matrix");
+            return matrix.MultiplyCore(factor, result);
+        }
+
+        /// <summary>
+        /// result = op(left) * op(right); a new dense matrix when <paramref name="result"/> is
+        /// <c>null</c>.
+        /// </summary>
+        public static Matrix<T> MultiplyInto(Matrix<T> left, TransposeOperation leftOperation,
+            Matrix<T> right, TransposeOperation rightOperation, Matrix<T> result)
+        {
+            if (ReferenceEquals(left, null))
+                throw new ArgumentNullException("left");
+            return left.MultiplyCore(MatrixOperationSide.Left, leftOperation, right, rightOperation, result);
         }
 
         #endregion
@@ -450,6 +540,14 @@ namespace Extreme.Mathematics.Generic
         }
 
         /// <summary>
+        /// A copy that shares the storage of this matrix.
+        /// </summary>
+        internal Matrix<T> ShallowCopy()
+        {
+            return (Matrix<T>)MemberwiseClone();
+        }
+
+        /// <summary>
         /// Gives the matrix storage of its own. A matrix that keeps no storage (a view) reads
         /// through to its source.
         /// </summary>
@@ -586,6 +684,16 @@ namespace Extreme.Mathematics.Generic
         public Matrix<T> GetSubmatrix(int startRow, int endRow, int startColumn, int endColumn)
         {
             return GetSubmatrix(startRow, endRow, 1, startColumn, endColumn, 1, TransposeOperation.None);
+        }
+
+        /// <summary>
+        /// The rows and columns in the given ranges, as a view.
+        /// </summary>
+        public Matrix<T> GetSubmatrix(Range rows, Range columns)
+        {
+            int endRow = rows.IsAll ? RowCount - 1 : rows.EndIndex;
+            int endColumn = columns.IsAll ? ColumnCount - 1 : columns.EndIndex;
+            return GetSubmatrix(rows.StartIndex, endRow, rows.Stride, columns.StartIndex, endColumn, columns.Stride, TransposeOperation.None);
         }
 
         public Matrix<T> GetSubmatrix(int startRow, int endRow, int rowStride, int startColumn, int endColumn, int columnStride)
@@ -948,6 +1056,44 @@ namespace Extreme.Mathematics.Generic
             return result;
         }
 
+        /// <summary>
+        /// Multiplies row i by factors[i], in place.
+        /// </summary>
+        [Obsolete("Use the ScaleRowsInPlace method instead.")]
+        public Matrix<T> ScaleRows(Vector<T> factors)
+        {
+            return ScaleRowsInPlace(factors);
+        }
+
+        /// <summary>
+        /// Multiplies column j by factors[j], in place.
+        /// </summary>
+        [Obsolete("Use the ScaleColumnsInPlace method instead.")]
+        public Matrix<T> ScaleColumns(Vector<T> factors)
+        {
+            return ScaleColumnsInPlace(factors);
+        }
+
+        /// <summary>
+        /// Multiplies row i by factors[i], in place.
+        /// </summary>
+        public Matrix<T> ScaleRowsInPlace(Vector<T> factors)
+        {
+            if (ReferenceEquals(factors, null))
+                throw new ArgumentNullException("factors");
+            return ScaleRowsCore(factors, this);
+        }
+
+        /// <summary>
+        /// Multiplies column j by factors[j], in place.
+        /// </summary>
+        public Matrix<T> ScaleColumnsInPlace(Vector<T> factors)
+        {
+            if (ReferenceEquals(factors, null))
+                throw new ArgumentNullException("factors");
+            return ScaleColumnsCore(factors, this);
+        }
+
         public T Norm(MatrixNorm norm)
         {
             return NormInternal(norm);
@@ -1077,6 +1223,49 @@ namespace Extreme.Mathematics.Generic
             for (int j = 0; j < first.ColumnCount; j++)
                 for (int i = 0; i < first.RowCount; i++)
                     result.SetValue(function(first.GetValue(i, j), second.GetValue(i, j)), i, j);
+            return result;
+        }
+
+        /// <summary>
+        /// The matrix that receives a product of <paramref name="rowCount"/> by
+        /// <paramref name="columnCount"/> elements: a new dense matrix when
+        /// <paramref name="result"/> is <c>null</c>, otherwise <paramref name="result"/> after a
+        /// shape check, with all its elements set to zero.
+        /// </summary>
+        internal static Matrix<T> CreateDenseProductMatrix(Matrix<T> result, int rowCount, int columnCount)
+        {
+            if (ReferenceEquals(result, null))
+                return Create(rowCount, columnCount);
+            return ClearResult(result, rowCount, columnCount);
+        }
+
+        /// <summary>
+        /// As <see cref="CreateDenseProductMatrix"/>, with a new sparse matrix when
+        /// <paramref name="result"/> is <c>null</c>.
+        /// </summary>
+        internal static Matrix<T> CreateProductMatrix(Matrix<T> result, int rowCount, int columnCount)
+        {
+            if (ReferenceEquals(result, null))
+                return CreateSparse(rowCount, columnCount);
+            return ClearResult(result, rowCount, columnCount);
+        }
+
+        /// <summary>
+        /// The same as <see cref="CreateDenseProductMatrix"/>.
+        /// </summary>
+        internal static Matrix<T> GetEmptyClone(Matrix<T> result, int rowCount, int columnCount)
+        {
+            return CreateDenseProductMatrix(result, rowCount, columnCount);
+        }
+
+        private static Matrix<T> ClearResult(Matrix<T> result, int rowCount, int columnCount)
+        {
+            if (result.RowCount != rowCount)
+                throw ThrowHelper.RowCountMismatch("result");
+            if (result.ColumnCount != columnCount)
+                throw ThrowHelper.ColumnCountMismatch("result");
+            foreach (var element in new List<RowColumnValueTriplet<T>>(result.NonzeroComponents))
+                result.SetValue(Operations<T>.Zero, element.Row, element.Column);
             return result;
         }
 
