@@ -534,6 +534,30 @@ Partial Module ChartStructures
             Me.Style.Pattern.Dash1 = 2
             Me.Style.Width = MathHelper.ScaleValue(Width, 1)
         End Sub
+        ''' <summary>
+        ''' ConfigureArrows with the line drawn in one solid color instead of a given fill.
+        ''' </summary>
+        Friend Sub ConfigureArrows(ByVal BeginArrow As Integer, ByVal EndArrow As Integer, ByVal PatternChoice As Integer, ByVal Width As Integer, ByVal LineColor As System.Drawing.Color)
+            Dim LineFill As FillStructure
+            LineFill.Initialize(LineColor)
+            ConfigureArrows(BeginArrow, EndArrow, PatternChoice, Width, LineFill)
+        End Sub
+
+        ''' <summary>
+        ''' The five-value setting the line groups use for their first line: the two arrow types,
+        ''' the pattern, the width and a solid color, as ConfigureArrows sets them.
+        ''' InitializeFromSource sets the same fields through ConfigureArrowsWithFill.
+        ''' </summary>
+        Friend Sub Initialize(ByVal eType As Integer, ByVal eDArray As Integer, ByVal eLinearPattern As Integer, ByVal Thickness As Integer, ByVal color As System.Drawing.Color)
+            ConfigureArrows(eType, eDArray, eLinearPattern, Thickness, color)
+        End Sub
+
+        Friend Sub InitializeFromSource(ByVal eType As Integer, ByVal eDArray As Integer, ByVal eLinearPattern As Integer, ByVal Thickness As Integer, ByVal color As System.Drawing.Color)
+            Dim LineFill As FillStructure
+            LineFill.Initialize(color)
+            ConfigureArrowsWithFill(eType, eDArray, eLinearPattern, Thickness, LineFill)
+        End Sub
+
         Friend Sub Deserialize(Source As String)
             Dim Fields As String()
             Dim FieldIndex As Integer

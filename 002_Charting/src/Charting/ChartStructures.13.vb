@@ -143,8 +143,12 @@ Partial Module ChartStructures
         ''' direction as the display orientation, line type 0, no dash array and the plain pattern,
         ''' the format taken from the single base line. The other names below are the same setting.
         ''' </summary>
-        Friend Sub Initialize(ByVal type As Enums._ObjectNumType, ByVal direction As Enums._LineDirection, ByVal Thickness As Integer, ByVal color As Color)
+        Friend Sub InitGroups(ByVal type As Enums._ObjectNumType, ByVal direction As Enums._LineDirection, ByVal Thickness As Integer, ByVal color As Color)
             InitGroups(type, Enums._ObjectFormatSource.SingleBase, direction, 0, 0, 1, Thickness, color)
+        End Sub
+
+        Friend Sub Initialize(ByVal type As Enums._ObjectNumType, ByVal direction As Enums._LineDirection, ByVal Thickness As Integer, ByVal color As Color)
+            InitGroups(type, direction, Thickness, color)
         End Sub
 
         Friend Sub Init(ByVal type As Enums._ObjectNumType, ByVal direction As Enums._LineDirection, ByVal Thickness As Integer, ByVal color As Color)
