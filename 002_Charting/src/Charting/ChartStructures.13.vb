@@ -501,6 +501,23 @@ Partial Module ChartStructures
 
         End Sub
 
+        ''' <summary>
+        ''' Writes Version, Active, the line group, the add-ends and Txt in the order Parse reads
+        ''' them. assignOutputString and ToSerializedString give the same string.
+        ''' </summary>
+        Friend Function Serialize() As String
+            Dim d As String = Tolerances.Line1Separator
+            Return Version.ToString & d & Active.ToString & d & Line.Serialize() & d & LineAddEnds.Serialize() & d & Txt
+        End Function
+
+        Friend Function assignOutputString() As String
+            Return Serialize()
+        End Function
+
+        Friend Function ToSerializedString() As String
+            Return Serialize()
+        End Function
+
     End Structure
 
     <Serializable()> _
