@@ -118,6 +118,12 @@ Partial Module ChartStructures
 
         End Sub
 
+        ''' <summary>Writes the five fields in the order ParseFields reads them.</summary>
+        Friend Function Serialize() As String
+            Dim d As String = ReportSettings.BarWidthDelimiter
+            Return Version.ToString & d & [Type].ToString & d & Amount.ToString & d & Amounthold.ToString & d & PercentEmpty.ToString
+        End Function
+
 
         ''' <summary>
         ''' Returns a boxed copy that callers cast back to BarWidthType. Structure fields go through their own

@@ -40,6 +40,12 @@ Partial Module ChartStructures
 
         End Sub
 
+        ''' <summary>Writes Version, Active and the tick in the order ParseText reads them.</summary>
+        Friend Function Serialize() As String
+            Dim d As String = Tolerances.DataLimitsDelimiter
+            Return Version.ToString & d & Active.ToString & d & Tick.SerializeTickmark()
+        End Function
+
 
         ''' <summary>
         ''' Returns a boxed copy that callers cast back to DataTickmarkStructure. Structure fields go through their own

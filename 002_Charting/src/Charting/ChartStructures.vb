@@ -90,6 +90,24 @@ Partial Module ChartStructures
 
             End If
         End Sub
+
+        ''' <summary>
+        ''' Writes Version, Active, the line group, the add-ends and the four end points in the
+        ''' order ParseFromString reads them. SerializeToString and assignOutputString give the same
+        ''' string.
+        ''' </summary>
+        Friend Function Serialize() As String
+            Dim d As String = Tolerances.ActiveLineDelimiter
+            Return Version.ToString & d & Active.ToString & d & Line.Serialize() & d & LineAddEnds.Serialize() & d & X1 & d & X2 & d & Y1 & d & Y2
+        End Function
+
+        Friend Function SerializeToString() As String
+            Return Serialize()
+        End Function
+
+        Friend Function assignOutputString() As String
+            Return Serialize()
+        End Function
         ''' <summary>
         ''' NumGroups is passed to Group(0).Initialize. It is separate from Line.NumGroups, which is
         ''' set from displayThickType.
