@@ -102,6 +102,27 @@ Partial Module ChartStructures
 
         End Sub
 
+        ''' <summary>
+        ''' Writes Version, FillType, the fill, TransparencyType and Transparency in the order
+        ''' ParseText reads them.
+        ''' </summary>
+        Friend Function Serialize() As String
+            Dim d As String = Tolerances.FillFormatDelimiter
+            Return Version.ToString & d & FillType.ToString & d & Fill.Serialize() & d & TransparencyType.ToString & d & Transparency.ToString
+        End Function
+
+        ''' <summary>
+        ''' A solid fill of color c with transparency t, stored inline (FillType and
+        ''' TransparencyType 0).
+        ''' </summary>
+        Friend Sub Initialize(ByVal c As System.Drawing.Color, ByVal t As Integer)
+            Version = 0
+            FillType = 0
+            Fill.Initialize(c)
+            TransparencyType = 0
+            Transparency = t
+        End Sub
+
 
         ''' <summary>
         ''' Returns a boxed copy that callers cast back to FillFormatStructure. Structure fields go through their own

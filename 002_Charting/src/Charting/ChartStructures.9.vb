@@ -399,6 +399,52 @@ Partial Module ChartStructures
             End If
         End Sub
 
+        ''' <summary>
+        ''' Writes Version, the line group, the add-ends, Color, Pattern, Active and Width in the
+        ''' order Parse reads them.
+        ''' </summary>
+        Friend Function Serialize() As String
+            Dim d As String = Tolerances.GridParmsSeparator
+            Return Version.ToString & d & Line.Serialize() & d & LineAddEnds.Serialize() & d & Color.ToString & d & Pattern.ToString & d & Active.ToString & d & Width.ToString
+        End Function
+
+        ''' <summary>
+        ''' The default grid that Parse gives for an empty string, with Active set to a. Init,
+        ''' Reset, Defaults, Make, SetValues, DefinePen and Erase_FrameStructure are the same setting.
+        ''' </summary>
+        Friend Sub Initialize(ByVal a As Integer)
+            Parse("")
+            Active = a
+        End Sub
+
+        Friend Sub Init(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        Friend Sub Reset(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        Friend Sub Defaults(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        Friend Sub Make(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        Friend Sub SetValues(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        Friend Sub DefinePen(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        Friend Sub Erase_FrameStructure(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
     End Structure
 
 <Serializable()> _
