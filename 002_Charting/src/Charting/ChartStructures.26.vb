@@ -161,6 +161,11 @@ Partial Module ChartStructures
 			result += delimiter + VertPosition(1).ToString
 			Return result
 		End Function
+
+		''' <summary>SerializeToString is the name some callers use for SerializeLine.</summary>
+		Friend Function SerializeToString() As String
+			Return SerializeLine()
+		End Function
 	End Structure
 
 	''' <summary>

@@ -72,6 +72,12 @@ Partial Module ChartStructures
 
         End Sub
 
+        ''' <summary>Writes Version, ValueType and Value in the order LoadFromString reads them.</summary>
+        Friend Function Serialize() As String
+            Dim d As String = ReportSettings.ValueSeparator
+            Return Version.ToString & d & ValueType.ToString & d & Value.ToString
+        End Function
+
 
         ''' <summary>
         ''' Returns a boxed copy that callers cast back to ValueStructure. Structure fields go through their own
@@ -155,6 +161,19 @@ Partial Module ChartStructures
             Next i
 
         End Sub
+
+        ''' <summary>
+        ''' Writes Version, NumGroups and groups 0 to NumGroups in the order LoadFromString reads
+        ''' them.
+        ''' </summary>
+        Friend Function Serialize() As String
+            Dim d As String = ReportSettings.ValueGroupsSeparator
+            Dim s As String = Version.ToString & d & NumGroups.ToString
+            For i As Integer = 0 To NumGroups
+                s &= d & Group(i).Serialize()
+            Next i
+            Return s
+        End Function
 
     End Structure
 
