@@ -179,6 +179,182 @@ Partial Module ChartStructures
         ''' only at that index, so the other entry keeps its values. A LineType outside 0 to 16
         ''' clears only the shifts and locations and leaves LayType as it was.
         ''' </summary>
+        ''' <summary>
+        ''' Makes the two layout entries (0 and 1) that ParseFromString and ResetLayout fill.
+        ''' </summary>
+        Private Sub Init_Lite()
+            ReDim HortAlign(1), LocationH(1), LocationV(1), MarginAbove(1), MarginBelow(1)
+            ReDim Rotation(1), ShiftH(1), ShiftV(1), VertAlign(1), VertPosition(1)
+        End Sub
+
+        ''' <summary>
+        ''' An inactive, empty line with the default font and both layout entries zeroed, as
+        ''' ParseFromString gives for an empty string. Clear, Ini, LL_TextLineDefault, Reset and
+        ''' InitializeText without arguments are the same.
+        ''' </summary>
+        Friend Sub Initialize()
+            ParseFromString("")
+        End Sub
+
+        Friend Sub Clear()
+            Initialize()
+        End Sub
+
+        Friend Sub Ini()
+            Initialize()
+        End Sub
+
+        Friend Sub LL_TextLineDefault()
+            Initialize()
+        End Sub
+
+        Friend Sub Reset()
+            Initialize()
+        End Sub
+
+        Friend Sub InitializeText()
+            Initialize()
+        End Sub
+
+        ''' <summary>
+        ''' A default line (see Initialize) with Active set to a and the text t. The many names
+        ''' below are the ones the callers use for this setting.
+        ''' </summary>
+        Friend Sub SetText(ByVal a As Integer, ByVal t As String)
+            Initialize()
+            Active = a
+            Text = t
+        End Sub
+
+        Friend Sub SetLabel(ByVal a As Integer, ByVal t As String)
+            SetText(a, t)
+        End Sub
+
+        Friend Sub SetTitle(ByVal a As Integer, ByVal t As String)
+            SetText(a, t)
+        End Sub
+
+        Friend Sub SetLabelText(ByVal a As Integer, ByVal t As String)
+            SetText(a, t)
+        End Sub
+
+        Friend Sub SetTitleText(ByVal a As Integer, ByVal t As String)
+            SetText(a, t)
+        End Sub
+
+        Friend Sub SetCaption(ByVal a As Integer, ByVal t As String)
+            SetText(a, t)
+        End Sub
+
+        Friend Sub SetCondition(ByVal a As Integer, ByVal t As String)
+            SetText(a, t)
+        End Sub
+
+        Friend Sub [Set](ByVal a As Integer, ByVal t As String)
+            SetText(a, t)
+        End Sub
+
+        Friend Sub Init(ByVal a As Integer, ByVal t As String)
+            SetText(a, t)
+        End Sub
+
+        Friend Sub InitText(ByVal a As Integer, ByVal t As String)
+            SetText(a, t)
+        End Sub
+
+        Friend Sub InitializeLabel(ByVal a As Integer, ByVal t As String)
+            SetText(a, t)
+        End Sub
+
+        Friend Sub Erase_LabelText(ByVal a As Integer, ByVal t As String)
+            SetText(a, t)
+        End Sub
+
+        Friend Sub InitLabel(ByVal a As Integer, ByVal t As String)
+            SetText(a, t)
+        End Sub
+
+        Friend Sub InitRefLabel(ByVal a As Integer, ByVal t As String)
+            SetText(a, t)
+        End Sub
+
+        Friend Sub InitializeRefLabel(ByVal a As Integer, ByVal t As String)
+            SetText(a, t)
+        End Sub
+
+        Friend Sub InitializeLegendLabel(ByVal a As Integer, ByVal t As String)
+            SetText(a, t)
+        End Sub
+
+        Friend Sub InitializeText(ByVal a As Integer, ByVal t As String)
+            SetText(a, t)
+        End Sub
+
+        Friend Sub FormDefaults(ByVal a As Integer, ByVal t As String)
+            SetText(a, t)
+        End Sub
+
+        Friend Sub ResetText(ByVal a As Integer, ByVal t As String)
+            SetText(a, t)
+        End Sub
+
+        Friend Sub ResetLabels(ByVal a As Integer, ByVal t As String)
+            SetText(a, t)
+        End Sub
+
+        Friend Sub SetValue(ByVal a As Integer, ByVal t As String)
+            SetText(a, t)
+        End Sub
+
+        Friend Sub SetNote(ByVal a As Integer, ByVal t As String)
+            SetText(a, t)
+        End Sub
+
+        Friend Sub SetRefLabel(ByVal a As Integer, ByVal t As String)
+            SetText(a, t)
+        End Sub
+
+        Friend Sub SetEntryText(ByVal a As Integer, ByVal t As String)
+            SetText(a, t)
+        End Sub
+
+        Friend Sub AssignText(ByVal a As Integer, ByVal t As String)
+            SetText(a, t)
+        End Sub
+
+        Friend Sub CopyX(ByVal a As Integer, ByVal t As String)
+            SetText(a, t)
+        End Sub
+
+        Friend Sub Erase_TextLineStructure(ByVal a As Integer, ByVal t As String)
+            SetText(a, t)
+        End Sub
+
+        ''' <summary>
+        ''' ApplyStyle, SetFontPtr and Reset with a number lay the line out as ResetLayout does for
+        ''' that line type.
+        ''' </summary>
+        Friend Sub ApplyStyle(ByVal LineType As Integer)
+            ResetLayout(LineType)
+        End Sub
+
+        Friend Sub SetFontPtr(ByVal LineType As Integer)
+            ResetLayout(LineType)
+        End Sub
+
+        Friend Sub Reset(ByVal LineType As Integer)
+            ResetLayout(LineType)
+        End Sub
+
+        ''' <summary>Serialize and Deserialize are the names some callers use.</summary>
+        Friend Function Serialize() As String
+            Return SerializeToString()
+        End Function
+
+        Friend Sub Deserialize(ByVal InString As String)
+            ParseFromString(InString)
+        End Sub
+
         Friend Sub ResetLayout(ByVal LineType As Integer)
 
             ShiftH(0) = 0

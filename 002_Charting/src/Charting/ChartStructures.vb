@@ -560,6 +560,35 @@ Partial Module ChartStructures
         Dim FillTransparency As Integer
         Dim FillType As Integer
         Dim Width As Integer
+
+        ''' <summary>
+        ''' Version 0 with the nine values in field order. Init, Initialize and Reset are the same
+        ''' setting.
+        ''' </summary>
+        Friend Sub BasedOn(ByVal _Active As Integer, ByVal _BorderColor As Integer, ByVal _BorderColorTransparency As Integer, ByVal _BorderType As Integer, ByVal _BorderWidth As Integer, ByVal _Fill As FillStructure, ByVal _FillTransparency As Integer, ByVal _FillType As Integer, ByVal _Width As Integer)
+            Version = 0
+            Active = _Active
+            BorderColor = _BorderColor
+            BorderColorTransparency = _BorderColorTransparency
+            BorderType = _BorderType
+            BorderWidth = _BorderWidth
+            Fill = DirectCast(_Fill.Clone(), FillStructure)
+            FillTransparency = _FillTransparency
+            FillType = _FillType
+            Width = _Width
+        End Sub
+
+        Friend Sub Init(ByVal _Active As Integer, ByVal _BorderColor As Integer, ByVal _BorderColorTransparency As Integer, ByVal _BorderType As Integer, ByVal _BorderWidth As Integer, ByVal _Fill As FillStructure, ByVal _FillTransparency As Integer, ByVal _FillType As Integer, ByVal _Width As Integer)
+            BasedOn(_Active, _BorderColor, _BorderColorTransparency, _BorderType, _BorderWidth, _Fill, _FillTransparency, _FillType, _Width)
+        End Sub
+
+        Friend Sub Initialize(ByVal _Active As Integer, ByVal _BorderColor As Integer, ByVal _BorderColorTransparency As Integer, ByVal _BorderType As Integer, ByVal _BorderWidth As Integer, ByVal _Fill As FillStructure, ByVal _FillTransparency As Integer, ByVal _FillType As Integer, ByVal _Width As Integer)
+            BasedOn(_Active, _BorderColor, _BorderColorTransparency, _BorderType, _BorderWidth, _Fill, _FillTransparency, _FillType, _Width)
+        End Sub
+
+        Friend Sub Reset(ByVal _Active As Integer, ByVal _BorderColor As Integer, ByVal _BorderColorTransparency As Integer, ByVal _BorderType As Integer, ByVal _BorderWidth As Integer, ByVal _Fill As FillStructure, ByVal _FillTransparency As Integer, ByVal _FillType As Integer, ByVal _Width As Integer)
+            BasedOn(_Active, _BorderColor, _BorderColorTransparency, _BorderType, _BorderWidth, _Fill, _FillTransparency, _FillType, _Width)
+        End Sub
     End Structure
 
 #End Region
