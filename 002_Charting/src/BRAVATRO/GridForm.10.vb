@@ -18,7 +18,7 @@ Partial Public NotInheritable Class GridForm
 		Dim EnhancedTextCellType2 As ValueModule.ComboCellType
 		Dim Ct As Integer
 		
-		With SpreadInputSheetView
+		With DataSheet
             .SheetName = StringTable2.GetText(173078)
             .RowCount = ReportSettings.NR
             .ColumnCount = ReportSettings.SortColumnIndex
@@ -26,7 +26,7 @@ Partial Public NotInheritable Class GridForm
             .Rows.Default.Height = CType(DpiScaler.ScaleHeight(22), Single)
 
             .ColumnHeader.Rows(0).Height = CType(DpiScaler.ScaleHeight(25), Single)
-            .ColumnHeader.Rows(0).Font = New System.Drawing.Font(SpreadInput.Font, FontStyle.Bold)
+            .ColumnHeader.Rows(0).Font = New System.Drawing.Font(FpSpread1.Font, FontStyle.Bold)
 
             .DefaultStyle.VerticalAlignment = CellVerticalAlignment.Bottom
 
@@ -36,7 +36,7 @@ Partial Public NotInheritable Class GridForm
             .ColumnHeader.DefaultStyle.HorizontalAlignment = CellHorizontalAlignment.Left
             .SelectionPolicy = SelectionPolicy.MultiRange
 
-            .DefaultStyle.Font = SpreadInput.Font
+            .DefaultStyle.Font = FpSpread1.Font
             .DefaultStyle.ForeColor = Drawing.Color.Black
             .AutoCalculation = False
             .AutoUpdateNotes = False
@@ -57,7 +57,7 @@ Partial Public NotInheritable Class GridForm
 		
 		ExportHelpers.ApplyDefaultPrintSettings(_printInfo)
 		
-		With SpreadInputInfoSheetView
+		With VarInfoSheet
             ' There is one row per variable attribute, ten in all, and one column per data column.
             .RowCount = 10
             .ColumnCount = ReportSettings.SortColumnIndex
@@ -83,21 +83,21 @@ Partial Public NotInheritable Class GridForm
             .RowHeader.DefaultStyle.HorizontalAlignment = CellHorizontalAlignment.Left
             .DefaultStyle.VerticalAlignment = CellVerticalAlignment.Bottom
             .SelectionPolicy = SelectionPolicy.MultiRange
-            .DefaultStyle.Font = SpreadInput.Font
+            .DefaultStyle.Font = FpSpread1.Font
             .DefaultStyle.ForeColor = Drawing.Color.Black
             .AutoCalculation = False
             .AutoUpdateNotes = False
             .DefaultStyle.CellType = RowCell
             .ColumnHeader.DefaultStyle.Renderer = ECRHR2
             .RowHeader.DefaultStyle.Renderer = ECRHR2
-            .ColumnHeader.Rows(0).Font = New System.Drawing.Font(SpreadInput.Font, System.Drawing.FontStyle.Bold)
+            .ColumnHeader.Rows(0).Font = New System.Drawing.Font(FpSpread1.Font, System.Drawing.FontStyle.Bold)
             .ColumnHeader.Rows(0).Height = CType(DpiScaler.ScaleHeight(25), Single)
             ' Info columns are labelled with plain numbers, matching the data sheet's column
             ' numbering.
             .ColumnHeader.AutoText = HeaderAutoText.Numbers
 		End With
 		
-		With SpreadCodeSheetView
+		With VarInfoSheetVertical
             ' The code sheet has one row per variable. Its first ten columns repeat the info
             ' sheet's row labels in the same order, and an eleventh narrow column follows them.
             .RowCount = ReportSettings.SortColumnIndex
@@ -149,7 +149,7 @@ Partial Public NotInheritable Class GridForm
             .DefaultStyle.VerticalAlignment = CellVerticalAlignment.Bottom
             .SelectionPolicy = SelectionPolicy.MultiRange
 
-            .DefaultStyle.Font = SpreadInput.Font
+            .DefaultStyle.Font = FpSpread1.Font
             .DefaultStyle.ForeColor = Drawing.Color.Black
             .AutoCalculation = False
             .AutoUpdateNotes = False
@@ -159,7 +159,7 @@ Partial Public NotInheritable Class GridForm
             .RowHeader.DefaultStyle.Renderer = ECRHR2
 
             .ColumnHeader.DefaultStyle.HorizontalAlignment = CellHorizontalAlignment.Left
-            .ColumnHeader.Rows(0).Font = New System.Drawing.Font(SpreadInput.Font, System.Drawing.FontStyle.Bold)
+            .ColumnHeader.Rows(0).Font = New System.Drawing.Font(FpSpread1.Font, System.Drawing.FontStyle.Bold)
             .ColumnHeader.Rows(0).Height = CType(DpiScaler.ScaleHeight(25), Single)
             .ColumnHeader.AutoText = HeaderAutoText.Numbers
 		End With
@@ -180,7 +180,7 @@ Partial Public NotInheritable Class GridForm
         tmp = GrdFrmLoadedFlag
         tmp2 = VarInfoShowingFlag
 
-        rowlabelwidth = CInt(SpreadInputInfo.ActiveSheet.RowHeader.Columns(0).Width)
+        rowlabelwidth = CInt(FpSpread2.ActiveSheet.RowHeader.Columns(0).Width)
 
         Try
 
@@ -190,13 +190,13 @@ Partial Public NotInheritable Class GridForm
 
             EnhancedCodeTextBox.Clear()
 
-            SpreadInput.SuspendLayout()
-            SpreadInputInfo.SuspendLayout()
+            FpSpread1.SuspendLayout()
+            FpSpread2.SuspendLayout()
 
             ' reset spreadsheets
-            SpreadInputSheetView.Reset()
-            SpreadInputInfoSheetView.Reset()
-            SpreadCodeSheetView.Reset()
+            DataSheet.Reset()
+            VarInfoSheet.Reset()
+            VarInfoSheetVertical.Reset()
 
             Call UpdateTitle()
 
@@ -207,22 +207,22 @@ Partial Public NotInheritable Class GridForm
             Call WorkBooks_Init()
 
             ' reset the skin
-            SpreadInput.Skin = ReportSettings.TempSkin
-            SpreadInputInfo.Skin = ReportSettings.TempSkin
+            FpSpread1.Skin = ReportSettings.TempSkin
+            FpSpread2.Skin = ReportSettings.TempSkin
 
             ' With the info sheet showing above the data in primary view, both row headers get the
             ' same width. Both sheets have SortColumnIndex columns of the same default width, so
             ' their columns line up.
             If VarInfoShowingFlag And ViewMode = ImportSettings.ViewMode2.Primary Then
-                SpreadInputSheetView.RowHeader.Columns(0).Width = SpreadInputInfo.ActiveSheet.RowHeader.Columns(0).Width
+                DataSheet.RowHeader.Columns(0).Width = FpSpread2.ActiveSheet.RowHeader.Columns(0).Width
             Else
-                SpreadInputSheetView.RowHeader.Columns(0).Width = CType(FindRowLabelWidth(), Single)
+                DataSheet.RowHeader.Columns(0).Width = CType(FindRowLabelWidth(), Single)
             End If
 
             Call ResizeVariableInfoSheet()
 
-            SpreadInput.ResumeLayout()
-            SpreadInputInfo.ResumeLayout()
+            FpSpread1.ResumeLayout()
+            FpSpread2.ResumeLayout()
 
 
             ' reset spreadsheet error
@@ -249,9 +249,9 @@ Partial Public NotInheritable Class GridForm
 
 			' The cursor goes back to the first cell, scrolled to the top left, with a single-cell
 			' selection.
-			SpreadInputSheetView.SetActiveCell(0, 0)
-			SpreadInput.ShowActiveCell(VerticalPosition.Top, HorizontalPosition.Left)
-            SpreadInputSheetView.Models.Selection.AddSelection(0, 0, 1, 1)
+			DataSheet.SetActiveCell(0, 0)
+			FpSpread1.ShowActiveCell(VerticalPosition.Top, HorizontalPosition.Left)
+            DataSheet.Models.Selection.AddSelection(0, 0, 1, 1)
 
 			' set column #
 			ReportSettings.ColNumber = 0
@@ -262,11 +262,11 @@ Partial Public NotInheritable Class GridForm
             ' so the controls are never left suspended.
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             ErrorOccurred = True
-            SpreadInput.ResumeLayout()
-            SpreadInputInfo.ResumeLayout()
+            FpSpread1.ResumeLayout()
+            FpSpread2.ResumeLayout()
         End Try
         ' focus back on the sheet
-        Call SpreadInput.Focus()
+        Call FpSpread1.Focus()
 
 
         ' set the tmp back
@@ -320,7 +320,7 @@ Partial Public NotInheritable Class GridForm
         If ActivePane = ImportSettings.EditTarget.Grid Then
 
             ' get active sheet
-            With SpreadInputSheetView
+            With DataSheet
 
                 ' The edit box is read-only only for a locked data column; the info and code panes
                 ' always leave it editable.
@@ -349,11 +349,11 @@ Partial Public NotInheritable Class GridForm
 
             If ViewMode = ImportSettings.ViewMode2.Primary Then
 
-                With SpreadInputInfoSheetView
+                With VarInfoSheet
                     ' On the info sheet, columns are variables and rows are attributes, so the
                     ' variable number comes from the column.
-                    I = SpreadInputInfoSheetView.ActiveColumnIndex + 1
-                    J = SpreadInputInfoSheetView.ActiveRowIndex
+                    I = VarInfoSheet.ActiveColumnIndex + 1
+                    J = VarInfoSheet.ActiveRowIndex
 
                     ' show them
                     EnhancedCodeToolTipLabelColumnRef.Text = StringTable2.GetText(268320) & CStr(.ActiveColumnIndex + 1)
@@ -373,11 +373,11 @@ Partial Public NotInheritable Class GridForm
 
             Else
 
-                With SpreadCodeSheetView
+                With VarInfoSheetVertical
                     ' The code sheet is the transpose of the info sheet: the variable number comes
                     ' from the row and the attribute from the column.
-                    I = SpreadCodeSheetView.ActiveRowIndex + 1
-                    J = SpreadCodeSheetView.ActiveColumnIndex
+                    I = VarInfoSheetVertical.ActiveRowIndex + 1
+                    J = VarInfoSheetVertical.ActiveColumnIndex
 
                     ' Code columns are named attributes, so the column reference shows the label.
                     EnhancedCodeToolTipLabelColumnRef.Text = StringTable2.GetText(268320) & .ActiveColumn.Label

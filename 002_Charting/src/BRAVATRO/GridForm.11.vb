@@ -20,7 +20,7 @@ Namespace BRAVATRO
             Dim ctl As Control
             ' A splitter resting at Panel1MinSize counts as collapsed. Any other position is
             ' treated as expanded and recorded in _lastSplitterDistance.
-            If SplitMat.SplitterDistance = SplitMat.Panel1MinSize Then
+            If SplitContainer1.SplitterDistance = SplitContainer1.Panel1MinSize Then
                 btt_VV_Expand.Image = DpiScaler.ResizeImage(ImageResources.Panel_Expand_Dark, 1.0#, True)
                 btt = ToolTipMain
                 ctl = btt_VV_Expand
@@ -29,7 +29,7 @@ Namespace BRAVATRO
                 cmd_VV_Toggle_CollapseShort(btt)
                 Menu_View_VarInfo_Expanded.Text = StringTable2.GetText(193474)
             Else
-                _lastSplitterDistance = SplitMat.SplitterDistance
+                _lastSplitterDistance = SplitContainer1.SplitterDistance
                 btt_VV_Expand.Image = DpiScaler.ResizeImage(ImageResources.Panel_Collapse_Dark, 1.0#, True)
                 btt = ToolTipMain
                 ctl = btt_VV_Expand
@@ -61,7 +61,7 @@ Namespace BRAVATRO
             If TurnOff Then
                 Dim SLI As New SetCalcAtOpeningAreaType(State)
                 Dim Retc As Boolean
-                Retc = Spreadsheet_Main.UndoManager.PerformUndoAction(SLI)
+                Retc = FpSpread1.UndoManager.PerformUndoAction(SLI)
             End If
         End Sub
 
@@ -167,7 +167,7 @@ Namespace BRAVATRO
                         EditFilter(-1)
                 End Select
             Catch ex As Exception
-                Spreadsheet_Main.ResumeLayout()
+                FpSpread1.ResumeLayout()
                 Cursor.Current = Cursors.Default
             End Try
         End Sub
@@ -257,14 +257,14 @@ Namespace BRAVATRO
                         ' The row header matches the var-info sheet only in Primary view with the
                         ' panel shown; otherwise it is sized from the row labels.
                         If VarInfoShowingFlag And ViewMode = ImportSettings.ViewMode2.Primary Then
-                            ColumnSheetView.RowHeader.Columns(0).Width = Spreadsheet_VarInfo.ActiveSheet.RowHeader.Columns(0).Width
+                            DataSheet.RowHeader.Columns(0).Width = FpSpread2.ActiveSheet.RowHeader.Columns(0).Width
                         Else
-                            ColumnSheetView.RowHeader.Columns(0).Width = CSng(FindRowLabelWidth())
+                            DataSheet.RowHeader.Columns(0).Width = CSng(FindRowLabelWidth())
                         End If
                     End If
                 End If
                 ConditionChecker.EnsureActiveRowVisible()
-                UpdateStatusLine(ColumnSheetView.ActiveCell.Value)
+                UpdateStatusLine(DataSheet.ActiveCell.Value)
                 Application.DoEvents()
             Catch ex As Exception
                 Dim ErrMess As String
@@ -286,7 +286,7 @@ Namespace BRAVATRO
             GrdFrmLoadedFlag = GrdFrmLoadedFlag2
             UpdateFPSVIShortFlag = UpdateFPSVIShortFlag2
             Me.Refresh()
-            Dim A1 As Boolean = Spreadsheet_Main.Focus()
+            Dim A1 As Boolean = FpSpread1.Focus()
             SetSheetTop(True)
             Cursor.Current = Cursors.Default
         End Sub

@@ -59,7 +59,7 @@ Partial Public NotInheritable Class GridForm
                                 _recentFileItems(I).Text &= StringTable2.GetText(271956)
                             End If
                         End If
-                        ExamplesMenu().Visible = True
+                        Menu_File_Examples.Visible = True
                         _exampleMenuItems(I).Text = StringTable2.GetText(271946) & I & StringTable2.GetText(271949) & Strings.Left(strValue(IntVal), strValue(IntVal).Length - 5)
                         _exampleMenuItems(I).Visible = True
                         _exampleMenuItems(I).Tag = strReturn(SpaceLoc)

@@ -44,7 +44,7 @@ Partial Public NotInheritable Class GridForm
                 ' steps are repeated here and the getting-started window is skipped.
                 If FnEndText = StringTable2.GetText(264736) Then
                     Me.Refresh()
-                    SpreadSheet.Focus()
+                    FpSpread1.Focus()
                     SetDialogActive(True)
 
                     cmbCellValue.SelectionLength = 0
@@ -75,7 +75,7 @@ Partial Public NotInheritable Class GridForm
         End If
 
         Me.Refresh()
-        SpreadSheet.Focus()
+        FpSpread1.Focus()
 
         SetDialogActive(True)
 
@@ -97,27 +97,27 @@ Partial Public NotInheritable Class GridForm
             Select Case keyData
                 Case Keys.Enter, Keys.Tab, Keys.Enter Or Keys.Shift, Keys.Tab Or Keys.Shift
                     If ActivePane = ImportSettings.EditTarget.Grid Then
-                        Dim Result1 As Boolean = Me.SpreadSheet.Focus()
+                        Dim Result1 As Boolean = Me.FpSpread1.Focus()
                     Else
-                        Dim Result1 As Boolean = Me.RichEditBox.Focus()
+                        Dim Result1 As Boolean = Me.FpSpread2.Focus()
                     End If
                     If ActivePane = ImportSettings.EditTarget.Grid Then
                         Me.HandleNavigationKey(keyData, Me.DataSheet)
-                        Me.SpreadSheet.ShowActiveCell(VerticalPosition.Nearest, HorizontalPosition.Nearest)
+                        Me.FpSpread1.ShowActiveCell(VerticalPosition.Nearest, HorizontalPosition.Nearest)
                     Else
-                        Me.HandleNavigationKey(keyData, Me.RichEditBox.ActiveSheet)
-                        Me.RichEditBox.ShowActiveCell(VerticalPosition.Nearest, HorizontalPosition.Nearest)
+                        Me.HandleNavigationKey(keyData, Me.FpSpread2.ActiveSheet)
+                        Me.FpSpread2.ShowActiveCell(VerticalPosition.Nearest, HorizontalPosition.Nearest)
                     End If
 
                     Return True
             End Select
 
-        ElseIf Me.RichEditBox.Focused Then
+        ElseIf Me.FpSpread2.Focused Then
             ' Up and Down are taken here as well, so arrow keys in the editor move between cells.
             Select Case keyData
                 Case Keys.Up, Keys.Down, Keys.Enter, Keys.Tab, Keys.Enter Or Keys.Shift, Keys.Tab Or Keys.Shift
-                    Me.HandleNavigationKey(keyData, Me.RichEditBox.ActiveSheet)
-                    Me.RichEditBox.ShowActiveCell(VerticalPosition.Nearest, HorizontalPosition.Nearest)
+                    Me.HandleNavigationKey(keyData, Me.FpSpread2.ActiveSheet)
+                    Me.FpSpread2.ShowActiveCell(VerticalPosition.Nearest, HorizontalPosition.Nearest)
                     Return True
             End Select
         End If
@@ -166,7 +166,7 @@ Partial Public NotInheritable Class GridForm
 
         Try
 
-            SpreadSheet.SuspendLayout()
+            FpSpread1.SuspendLayout()
 
             GrdFrmLoadedFlag = False
 
@@ -181,8 +181,8 @@ Partial Public NotInheritable Class GridForm
 
             SetWorkBook_SerialNumLabel()
 
-            RichEditSheet.ColumnCount = DataSheet.ColumnCount
-            VarInfoSheet.RowCount = RichEditSheet.ColumnCount
+            VarInfoSheet.ColumnCount = DataSheet.ColumnCount
+            VarInfoSheetVertical.RowCount = VarInfoSheet.ColumnCount
 
             UpdateStatusLabels()
 
@@ -193,14 +193,14 @@ Partial Public NotInheritable Class GridForm
             Menu_Data_Fill.Enabled = True
             Menu_Data_Font.Enabled = True
 
-            SpreadSheet.ResumeLayout()
+            FpSpread1.ResumeLayout()
 
         Catch ex As Exception 'Open workbooks problems
             Cursor.Current = Cursors.Default
             ErrorOccurred = True
             ' Layout was suspended above and must be resumed on failure too, or the form stays
             ' locked.
-            SpreadSheet.ResumeLayout() 'must unlock form, so I can exit
+            FpSpread1.ResumeLayout() 'must unlock form, so I can exit
         End Try
         '------------------------------------------------------------------------
         GrdFrmLoadedFlag = Cur_UFG_LockedFlag

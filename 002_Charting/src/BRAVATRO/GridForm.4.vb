@@ -49,7 +49,7 @@ Namespace BRAVATRO
                     ' The resize runs through the sheet's UndoManager rather than directly, so the
                     ' Undo command can reverse it.
                     UndoItem = New Charting.ResizeUndoAction(nDoWhatOrIndex)
-                    Dim b11 As Boolean = GrdFileSheet.UndoManager.PerformUndoAction(UndoItem)
+                    Dim b11 As Boolean = FpSpread1.UndoManager.PerformUndoAction(UndoItem)
 
                 Case Menu_Edit_Find.Name, Context_Edit_Find.Name : RunSpreadCommand(6)
                 Case Menu_Edit_Replace.Name, Context_Edit_Replace.Name : RunSpreadCommand(8)
@@ -100,15 +100,15 @@ Namespace BRAVATRO
         ''' set by typing or fitting, leaves every item unchecked.
         ''' </summary>
         Private Sub UpdateZoomMenuChecks(d As Object, e As EventArgs)
-            Menu_Data_Zoom_40.Checked = Me.GrdFileSheet.ZoomFactor = 0.4!
-            Menu_Data_Zoom_50.Checked = Me.GrdFileSheet.ZoomFactor = 0.5!
-            Menu_Data_Zoom_75.Checked = Me.GrdFileSheet.ZoomFactor = 0.75!
-            Menu_Data_Zoom_100.Checked = Me.GrdFileSheet.ZoomFactor = 1.0!
-            Menu_Data_Zoom_125.Checked = Me.GrdFileSheet.ZoomFactor = 1.25!
-            Menu_Data_Zoom_150.Checked = Me.GrdFileSheet.ZoomFactor = 1.5!
-            Menu_Data_Zoom_200.Checked = Me.GrdFileSheet.ZoomFactor = 2.0!
-            Menu_Data_Zoom_300.Checked = Me.GrdFileSheet.ZoomFactor = 3.0!
-            Menu_Data_Zoom_400.Checked = Me.GrdFileSheet.ZoomFactor = 4.0!
+            Menu_Data_Zoom_40.Checked = Me.FpSpread1.ZoomFactor = 0.4!
+            Menu_Data_Zoom_50.Checked = Me.FpSpread1.ZoomFactor = 0.5!
+            Menu_Data_Zoom_75.Checked = Me.FpSpread1.ZoomFactor = 0.75!
+            Menu_Data_Zoom_100.Checked = Me.FpSpread1.ZoomFactor = 1.0!
+            Menu_Data_Zoom_125.Checked = Me.FpSpread1.ZoomFactor = 1.25!
+            Menu_Data_Zoom_150.Checked = Me.FpSpread1.ZoomFactor = 1.5!
+            Menu_Data_Zoom_200.Checked = Me.FpSpread1.ZoomFactor = 2.0!
+            Menu_Data_Zoom_300.Checked = Me.FpSpread1.ZoomFactor = 3.0!
+            Menu_Data_Zoom_400.Checked = Me.FpSpread1.ZoomFactor = 4.0!
         End Sub
         Private Sub OnDataMenuClick(d As Object, e As EventArgs)
             System.Windows.Forms.Application.DoEvents()

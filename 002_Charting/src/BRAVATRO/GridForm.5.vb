@@ -63,13 +63,13 @@ Partial Public NotInheritable Class GridForm
             Case Context_Edit_VarInfo_Misc.Name
                 Dim Column As Integer
 
-                ' In Primary view each variable is a row of VarInfoGrid. Otherwise it is a column
-                ' of MainDataGrid, so the active index is read from whichever grid shows
+                ' In Primary view each variable is a row of VarInfoSheetVertical. Otherwise it is a column
+                ' of DataSheet, so the active index is read from whichever grid shows
                 ' variables.
                 If (ViewMode = ImportSettings.ViewMode2.Primary) Then
-                    Column = VarInfoGrid.ActiveRowIndex
+                    Column = VarInfoSheetVertical.ActiveRowIndex
                 Else
-                    Column = MainDataGrid.ActiveColumnIndex
+                    Column = DataSheet.ActiveColumnIndex
                 End If
 
                 ' Index 0 to 9 picks the attribute, in the same order as the VarInfo entries

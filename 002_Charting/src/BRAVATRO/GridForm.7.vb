@@ -7,7 +7,6 @@ Partial Public NotInheritable Class GridForm
 
 #Region "Implementation Variables"
     Private _isColumnResizing As Boolean
-    Friend CurrentLastRow As Integer
     Private _resizingColumnIndex As Integer
     Friend TransformTable As ImportSettings.SheetState
 #End Region
@@ -69,7 +68,7 @@ Partial Public NotInheritable Class GridForm
         Next
 
         ' Keeps the ready button's color in step with the header sheet's default style.
-        PASSReadyButton.BackColor = HeaderSheet.DefaultStyle.BackColor
+        PASSReadyButton.BackColor = VarInfoSheet.DefaultStyle.BackColor
 
         TrueToolStripContainer.BackgroundImage = CType(PanelImageScaler.ResizeForDPI(TrueToolStripContainer, 2), Image)
         RecentPanel.BackgroundImage = CType(PanelImageScaler.ResizeForDPI(RecentPanel, 2), Image)
@@ -210,7 +209,7 @@ Partial Public NotInheritable Class GridForm
         ' Sort positions are reset to their defaults each time the spreads are configured.
         ReportSettings.SortColumnIndex = ReportSettings.DefaultSortColumnIndex
         ReportSettings.SortRowIndex = ReportSettings.DefaultSortRowIndex
-        With DataSpread
+        With FpSpread1
             .Skin = ReportSettings.SpreadSkin
             .AllowCellOverflow = False
             .AutoClipboard = False
@@ -274,40 +273,40 @@ Partial Public NotInheritable Class GridForm
             .Picture = DpiScaler.ResizeImage(ImageResources.Data_FilterTransLock, 0.7, True)
             .TextAlign = ECHR_Filter.TextAlign
         End With
-        ' HeaderSpread copies most of its settings from DataSpread, so it must be configured after
-        ' DataSpread. It differs only in horizontal scroll policy and ScrollBarShowMax.
-        With HeaderSpread
-            .Skin = DataSpread.Skin
-            .AllowCellOverflow = DataSpread.AllowCellOverflow
-            .AutoClipboard = DataSpread.AutoClipboard
+        ' FpSpread2 copies most of its settings from FpSpread1, so it must be configured after
+        ' FpSpread1. It differs only in horizontal scroll policy and ScrollBarShowMax.
+        With FpSpread2
+            .Skin = FpSpread1.Skin
+            .AllowCellOverflow = FpSpread1.AllowCellOverflow
+            .AutoClipboard = FpSpread1.AutoClipboard
             .HorizontalScrollBarPolicy = FarPoint.Win.Spread.ScrollBarPolicy.AsNeeded
             .VerticalScrollBarPolicy = FarPoint.Win.Spread.ScrollBarPolicy.Always
-            .AllowDragDrop = DataSpread.AllowDragDrop
-            .AllowDragFill = DataSpread.AllowDragFill
-            .AllowEditOverflow = DataSpread.AllowEditOverflow
-            .AllowUserFormulas = DataSpread.AllowUserFormulas
-            .ClipboardPasteToFill = DataSpread.ClipboardPasteToFill
-            .EditModeReplace = DataSpread.EditModeReplace
-            .ScrollBarTrackPolicy = DataSpread.ScrollBarTrackPolicy
+            .AllowDragDrop = FpSpread1.AllowDragDrop
+            .AllowDragFill = FpSpread1.AllowDragFill
+            .AllowEditOverflow = FpSpread1.AllowEditOverflow
+            .AllowUserFormulas = FpSpread1.AllowUserFormulas
+            .ClipboardPasteToFill = FpSpread1.ClipboardPasteToFill
+            .EditModeReplace = FpSpread1.EditModeReplace
+            .ScrollBarTrackPolicy = FpSpread1.ScrollBarTrackPolicy
             .ScrollTipPolicy = FarPoint.Win.Spread.ScrollTipPolicy.Off
             ' Both spreads share one UndoManager, so edits in either spread go into a single undo
             ' history.
-            .UndoManager = DataSpread.UndoManager
-            .SuspendAnimations = DataSpread.SuspendAnimations
-            .Font = DataSpread.Font
-            .BorderCollapse = DataSpread.BorderCollapse
+            .UndoManager = FpSpread1.UndoManager
+            .SuspendAnimations = FpSpread1.SuspendAnimations
+            .Font = FpSpread1.Font
+            .BorderCollapse = FpSpread1.BorderCollapse
             .ScrollBarShowMax = True
             .ScrollBarMaxAlign = True
-            .ActiveSheet = HeaderSheet
+            .ActiveSheet = VarInfoSheet
         End With
         ' New actions, undos and redos all go to the same handler on the shared manager.
-        AddHandler DataSpread.UndoManager.ActionComplete, AddressOf OnUndoRedoComplete
-        AddHandler DataSpread.UndoManager.UndoComplete, AddressOf OnUndoRedoComplete
-        AddHandler DataSpread.UndoManager.RedoComplete, AddressOf OnUndoRedoComplete
-        SplitContainer_OutputAndDesignSheet.SplitterDistance = CurrentLastRow
-        SplitContainer_OutputAndDesignSheet.Panel1MinSize = PanelMinSize
+        AddHandler FpSpread1.UndoManager.ActionComplete, AddressOf OnUndoRedoComplete
+        AddHandler FpSpread1.UndoManager.UndoComplete, AddressOf OnUndoRedoComplete
+        AddHandler FpSpread1.UndoManager.RedoComplete, AddressOf OnUndoRedoComplete
+        GridSplitContainer.SplitterDistance = CurrentLastRow
+        GridSplitContainer.Panel1MinSize = PanelMinSize
         ' The upper panel starts collapsed whatever splitter distance was set.
-        SplitContainer_OutputAndDesignSheet.Panel1Collapsed = True
+        GridSplitContainer.Panel1Collapsed = True
         ColumnEditor.SearchText = StringTable2.GetText(267715)
         RowFilterState.FormatString = StringTable2.GetText(171782)
     End Sub
@@ -315,9 +314,9 @@ Partial Public NotInheritable Class GridForm
     Private Sub OnSpreadDoubleClick(sender As Object, e As MouseEventArgs)
         ' Reacts only to the second click of a left-button double-click.
         If e.Clicks = 2 And e.Button = MouseButtons.Left Then
-            ' Hit testing uses DataSpread's coordinates. Hits outside the column header are
+            ' Hit testing uses FpSpread1's coordinates. Hits outside the column header are
             ' ignored.
-            Dim hit As FarPoint.Win.Spread.HitTestInformation = DataSpread.HitTest(e.X, e.Y)
+            Dim hit As FarPoint.Win.Spread.HitTestInformation = FpSpread1.HitTest(e.X, e.Y)
             If hit.Type = FarPoint.Win.Spread.HitTestType.ColumnHeader Then
                 ' A double-click on a column edge resizes through an undo action, so the width
                 ' change can be undone. The column's Resizable flag is turned off first.
@@ -327,7 +326,7 @@ Partial Public NotInheritable Class GridForm
                     DataSheet.Columns(hit.HeaderInfo.ResizingColumn).Resizable = False
                     Dim action As ColumnWidthUndoAction2
                     action = New ColumnWidthUndoAction2(hit.HeaderInfo.ResizingColumn)
-                    Dim performed As Boolean = DataSpread.UndoManager.PerformUndoAction(action)
+                    Dim performed As Boolean = FpSpread1.UndoManager.PerformUndoAction(action)
                 Else
                     ' The selection is cleared before the variable name command opens.
                     DataSheet.Models.Selection.ClearSelection()

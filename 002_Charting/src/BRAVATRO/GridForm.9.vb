@@ -13,8 +13,6 @@ Partial Public NotInheritable Class GridForm
    Inherits System.Windows.Forms.Form
 
    Dim _scrollSyncActive As Boolean
-   Friend BaseHeight As Integer
-   Friend SavedLastRow As Integer
    Dim _otherSheetColumnWidths As ValueModule.ColumnWidthState
    Dim _columnState As ValueModule.ColumnWidthState
 
@@ -31,31 +29,31 @@ Partial Public NotInheritable Class GridForm
          VariableInfoMenuItem.Checked = True
          ShortVIBar.Visible = True
          ToolTipHelper.SetToolTipText(ShortFSToolTip, VarInfoButton, ReportSettings.TipTexts(37))
-         GPnlVI.Panel1Collapsed = False
+         GridSplitContainer.Panel1Collapsed = False
          LayoutPanels(True)
          If ViewMode = ImportSettings.ViewMode2.Primary Then
-            VariableInfoSheet.RowHeader.Columns(0).Width = TransposedSheet.RowHeader.Columns(0).Width
+            VarInfoSheet.RowHeader.Columns(0).Width = VarInfoSheetVertical.RowHeader.Columns(0).Width
             ' The flag is True only while this loop copies each column viewport's left column into
             ' the short grid, and it is cleared right after.
             _scrollSyncActive = True
             Dim i As Integer
-            For i = 0 To DataSheetFPSpreadSheet.GetColumnViewportCount - 1
-               FPSpreadSheetShort.SetViewportLeftColumn(i, DataSheetFPSpreadSheet.GetViewportLeftColumn(i))
+            For i = 0 To FpSpread1.GetColumnViewportCount - 1
+               FpSpread2.SetViewportLeftColumn(i, FpSpread1.GetViewportLeftColumn(i))
             Next
             _scrollSyncActive = False
          Else
-            VariableInfoSheet.RowHeader.Columns(0).Width = FindRowLabelWidth
+            VarInfoSheet.RowHeader.Columns(0).Width = FindRowLabelWidth
             ' The info sheet's active column picks both the short grid's top row and the data
             ' sheet's active row.
-            FPSpreadSheetShort.SetViewportTopRow(0, VariableInfoSheet.ActiveColumnIndex)
-            DataSheet.ActiveRowIndex = VariableInfoSheet.ActiveColumnIndex
+            FpSpread2.SetViewportTopRow(0, VarInfoSheet.ActiveColumnIndex)
+            DataSheet.ActiveRowIndex = VarInfoSheet.ActiveColumnIndex
          End If
          ' Focus is called for its effect. The result is not used.
-         Dim HasFocus As Boolean = FPSpreadSheetShort.Focus
+         Dim HasFocus As Boolean = FpSpread2.Focus
          UpdateFPSVIShortFlag = True
       Else
          UpdateFPSVIShortFlag = False
-         GPnlVI.Panel1Collapsed = True
+         GridSplitContainer.Panel1Collapsed = True
          PnlS0.Visible = False
          CPnlShort.CurveMode = RENLEVO1.CornerCurveMode.UpperRightLowerRight
          CPnlShort.Height = PnlMas.Height
@@ -65,8 +63,8 @@ Partial Public NotInheritable Class GridForm
          ToolTipHelper.SetToolTipText(ShortFSToolTip, VarInfoButton, ReportSettings.TipTexts(36))
          VariableInfoMenuItem.Checked = False
          ShortVIBar.Visible = False
-         VariableInfoSheet.RowHeader.Columns(0).Width = FindRowLabelWidth
-         Dim HasFocus As Boolean = DataSheetFPSpreadSheet.Focus
+         VarInfoSheet.RowHeader.Columns(0).Width = FindRowLabelWidth
+         Dim HasFocus As Boolean = FpSpread1.Focus
       End If
 
    End Sub
@@ -75,44 +73,44 @@ Partial Public NotInheritable Class GridForm
 
       ViewMode = Sheet
       If Sheet = ImportSettings.ViewMode2.Primary Then
-         FPSpreadSheetShort.ActiveSheet = TransposedSheet
+         FpSpread2.ActiveSheet = VarInfoSheetVertical
          ' Rows and columns swap between the two sheets. The data sheet's active row becomes the
          ' transposed sheet's active column, and the reverse in the other branch.
-         TransposedSheet.ActiveColumnIndex = DataSheet.ActiveRowIndex
+         VarInfoSheetVertical.ActiveColumnIndex = DataSheet.ActiveRowIndex
          ' An active data column of 10 maps to transposed row 0 rather than row 10.
          If DataSheet.ActiveColumnIndex = 10 Then
-            TransposedSheet.ActiveRowIndex = 0
+            VarInfoSheetVertical.ActiveRowIndex = 0
          Else
-            TransposedSheet.ActiveRowIndex = DataSheet.ActiveColumnIndex
+            VarInfoSheetVertical.ActiveRowIndex = DataSheet.ActiveColumnIndex
          End If
-         VariableInfoSheet.RowHeader.Columns(0).Width = TransposedSheet.RowHeader.Columns(0).Width
+         VarInfoSheet.RowHeader.Columns(0).Width = VarInfoSheetVertical.RowHeader.Columns(0).Width
          ' Each view restores its own splitter position, the one ClampSplitter last recorded for
          ' that view.
-         GPnlVI.SplitterDistance = CurrentLastRow
-         FPSpreadSheetShort.ZoomFactor = DefaultScale
+         GridSplitContainer.SplitterDistance = CurrentLastRow
+         FpSpread2.ZoomFactor = DefaultScale
          Dim i As Integer
          ' The loop bound is read once. Each pass adds or removes at most one column viewport,
          ' then copies viewport i's preferred width and left column from the data grid.
-         For i = 0 To DataSheetFPSpreadSheet.GetColumnViewportCount() - 1
-            If DataSheetFPSpreadSheet.GetColumnViewportCount() > FPSpreadSheetShort.GetColumnViewportCount() Then
-               FPSpreadSheetShort.AddViewport(-1, i)
-            ElseIf DataSheetFPSpreadSheet.GetColumnViewportCount() < FPSpreadSheetShort.GetColumnViewportCount() Then
-               FPSpreadSheetShort.RemoveViewport(-1, i)
+         For i = 0 To FpSpread1.GetColumnViewportCount() - 1
+            If FpSpread1.GetColumnViewportCount() > FpSpread2.GetColumnViewportCount() Then
+               FpSpread2.AddViewport(-1, i)
+            ElseIf FpSpread1.GetColumnViewportCount() < FpSpread2.GetColumnViewportCount() Then
+               FpSpread2.RemoveViewport(-1, i)
             End If
-            FPSpreadSheetShort.SetViewportPreferredWidth(i, DataSheetFPSpreadSheet.GetViewportPreferredWidth(i))
-            FPSpreadSheetShort.ShowColumn(i, DataSheetFPSpreadSheet.GetViewportLeftColumn(i), HorizontalPosition.Left)
+            FpSpread2.SetViewportPreferredWidth(i, FpSpread1.GetViewportPreferredWidth(i))
+            FpSpread2.ShowColumn(i, FpSpread1.GetViewportLeftColumn(i), HorizontalPosition.Left)
          Next
          UpdateFPSVIShortFlag = False
          UpdateStatusLabels()
          ToolTipHelper.SetToolTipText(ShortFSToolTip, PnlS0, ReportSettings.TipTexts(28))
       Else
-         FPSpreadSheetShort.ActiveSheet = DataSheet
-         VariableInfoSheet.RowHeader.Columns(0).Width = FindRowLabelWidth()
-         DataSheet.ActiveColumnIndex = TransposedSheet.ActiveRowIndex
-         DataSheet.ActiveRowIndex = TransposedSheet.ActiveColumnIndex
-         GPnlVI.SplitterDistance = MaxRow
-         FPSpreadSheetShort.ZoomFactor = DefaultScale
-         FPSpreadSheetShort.ShowActiveCell(VerticalPosition.Nearest, HorizontalPosition.Nearest)
+         FpSpread2.ActiveSheet = DataSheet
+         VarInfoSheet.RowHeader.Columns(0).Width = FindRowLabelWidth()
+         DataSheet.ActiveColumnIndex = VarInfoSheetVertical.ActiveRowIndex
+         DataSheet.ActiveRowIndex = VarInfoSheetVertical.ActiveColumnIndex
+         GridSplitContainer.SplitterDistance = MaxRow
+         FpSpread2.ZoomFactor = DefaultScale
+         FpSpread2.ShowActiveCell(VerticalPosition.Nearest, HorizontalPosition.Nearest)
          UpdateFPSVIShortFlag = True
          UpdateStatusLabels()
          ToolTipHelper.SetToolTipText(ShortFSToolTip, PnlS0, ReportSettings.TipTexts(29))
@@ -139,20 +137,20 @@ Partial Public NotInheritable Class GridForm
    Private Sub ClampSplitter()
 
         If ViewMode = ImportSettings.ViewMode2.Primary Then
-            If GPnlVI.SplitterDistance < PanelMinSize Then
-                GPnlVI.SplitterDistance = PanelMinSize
+            If GridSplitContainer.SplitterDistance < PanelMinSize Then
+                GridSplitContainer.SplitterDistance = PanelMinSize
             End If
             ' The upper bound is applied last, so SavedLastRow wins if it is below PanelMinSize.
             ' The other view has only a lower bound.
-            If GPnlVI.SplitterDistance > SavedLastRow Then
-                GPnlVI.SplitterDistance = SavedLastRow
+            If GridSplitContainer.SplitterDistance > SavedLastRow Then
+                GridSplitContainer.SplitterDistance = SavedLastRow
             End If
-            CurrentLastRow = GPnlVI.SplitterDistance
+            CurrentLastRow = GridSplitContainer.SplitterDistance
         Else
-            If GPnlVI.SplitterDistance < NextRow Then
-                GPnlVI.SplitterDistance = NextRow
+            If GridSplitContainer.SplitterDistance < NextRow Then
+                GridSplitContainer.SplitterDistance = NextRow
             End If
-            MaxRow = GPnlVI.SplitterDistance
+            MaxRow = GridSplitContainer.SplitterDistance
         End If
 
    End Sub
@@ -160,17 +158,17 @@ Partial Public NotInheritable Class GridForm
    Friend Sub SetExtraRowVisible(ByVal Value As Boolean)
 
       If Value Then
-         TransposedSheet.Rows(9).Visible = True
+         VarInfoSheetVertical.Rows(9).Visible = True
          DataSheet.Columns(9).Visible = True
          ' Row 9 of the transposed sheet and column 9 of the data sheet are shown or hidden
          ' together. With 10 rows this gives 22*10+48 = 268 before DPI scaling, or 246 when one
          ' row is hidden.
-         BaseHeight = DpiScaler.ScaleHeight(22 * TransposedSheet.RowCount + 48)
+         BaseHeight = DpiScaler.ScaleHeight(22 * VarInfoSheetVertical.RowCount + 48)
          SavedLastRow = BaseHeight
       Else
-         TransposedSheet.Rows(9).Visible = False
+         VarInfoSheetVertical.Rows(9).Visible = False
          DataSheet.Columns(9).Visible = False
-         BaseHeight = DpiScaler.ScaleHeight(22 * (TransposedSheet.RowCount - 1) + 48)
+         BaseHeight = DpiScaler.ScaleHeight(22 * (VarInfoSheetVertical.RowCount - 1) + 48)
          SavedLastRow = BaseHeight
       End If
       ' Converts the zoom factor to a percentage, so 1.0 becomes 100.
@@ -218,8 +216,8 @@ Partial Public NotInheritable Class GridForm
          g = Me.CreateGraphics
          ' Each string is measured in its own grid's font with 4 pixels of padding, and the wider
          ' one is used.
-         Dim SValueLength As Integer = CInt(g.MeasureString(TextDataMessage, DataSheetFPSpreadSheet.Font).Width + 4.0F)
-         Dim SLabelLength As Integer = CInt(g.MeasureString(LabelMessage, FPSpreadSheetShort.Font).Width + 4.0F)
+         Dim SValueLength As Integer = CInt(g.MeasureString(TextDataMessage, FpSpread1.Font).Width + 4.0F)
+         Dim SLabelLength As Integer = CInt(g.MeasureString(LabelMessage, FpSpread2.Font).Width + 4.0F)
          FindRowLabelWidth = MathHelper.Max(SValueLength, SLabelLength)
       Catch ex As Exception
          ' Fall back to an estimate from the message length

@@ -4,15 +4,15 @@ Namespace BRAVATRO
 Partial Public NotInheritable Class GridForm
 	Inherits System.Windows.Forms.Form
 
-	Friend WithEvents _varInfoSpread As FarPoint.Win.Spread.FpSpread
-	Friend WithEvents _spread As FarPoint.Win.Spread.FpSpread
+	Friend WithEvents FpSpread2 As FarPoint.Win.Spread.FpSpread
+	Friend WithEvents FpSpread1 As FarPoint.Win.Spread.FpSpread
 
-	Friend WithEvents _formulaTextBox As System.Windows.Forms.RichTextBox
-	Friend WithEvents _formulaViewButton As RENLEVO1.ButtonNC
-	Friend WithEvents _varInfoButton As RENLEVO1.ButtonNC
-	Friend WithEvents _zoomPlusButton As RENLEVO1.ButtonNC
-	Friend WithEvents _zoomMinusButton As RENLEVO1.ButtonNC
-	Friend WithEvents _zoomPercentBox As RENLEVO1.ComboBoxNC
+	Friend WithEvents FormulaTextBox As System.Windows.Forms.RichTextBox
+	Friend WithEvents FormulaViewButton As RENLEVO1.ButtonNC
+	Friend WithEvents VarInfoButton As RENLEVO1.ButtonNC
+	Friend WithEvents ZoomInButton As RENLEVO1.ButtonNC
+	Friend WithEvents ZoomOutButton As RENLEVO1.ButtonNC
+	Friend WithEvents ZoomComboBox As RENLEVO1.ComboBoxNC
 
 	Public GrdFrmLoadedFlag As Boolean
 	Public VarInfoShowingFlag As Boolean
@@ -29,7 +29,7 @@ Partial Public NotInheritable Class GridForm
 
 		If ReportSettings.TestMode <> 0 Then
 			Me.Btn_TracerOms.AutoToolTip = False
-			Me._varInfoButton.AutoToolTip = False
+			Me.VarInfoButton.AutoToolTip = False
 			Me.Btn_TracerOmets.AutoToolTip = False
 			Me.Btn_Cut1_Start.AutoToolTip = False
 			Me.Btn_Cut1_End.AutoToolTip = False
@@ -48,7 +48,7 @@ Partial Public NotInheritable Class GridForm
 			SidePanel.Height = ToolbarPanel.Height
 			SidePanel.Top = ToolbarPanel.Top
 
-			PlusMinusSplitPanel.Width = (_varInfoButton.Width * 5) + DpiScaler.ScaleByDpi(6)
+			PlusMinusSplitPanel.Width = (VarInfoButton.Width * 5) + DpiScaler.ScaleByDpi(6)
 			PlusMinusSplitPanel.Height = SidePanel.Height
 			PlusMinusSplitPanel.Top = SidePanel.Top
 
@@ -73,8 +73,8 @@ Partial Public NotInheritable Class GridForm
 
 		ConfigureSpreads()
 
-		ExportHelpers.ConfigureKeyBindings(_spread, True)
-		ExportHelpers.ConfigureKeyBindings(_varInfoSpread, True)
+		ExportHelpers.ConfigureKeyBindings(FpSpread1, True)
+		ExportHelpers.ConfigureKeyBindings(FpSpread2, True)
 
 		WireButtonHandlers()
 		InitializeMenus()
@@ -104,7 +104,7 @@ Partial Public NotInheritable Class GridForm
 
 		ReloadWorkbook()
 
-		_spread.Select()
+		FpSpread1.Select()
 
 		GrdFrmLoadedFlag = True
 

@@ -30,7 +30,7 @@ Partial Public NotInheritable Class GridForm
         '  from with another subroutine.
 
         Application.DoEvents()
-        Spr.SuspendLayout()
+        FpSpread1.SuspendLayout()
 
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
@@ -38,9 +38,9 @@ Partial Public NotInheritable Class GridForm
         Select Case ResizeType
             Case 0
                 If AllowMacroRecord Then MacroRecorder.RecordMacro(5017)
-                Spr_Sheet.Columns(0, Spr_Sheet.ColumnCount - 1).ResetWidth()
-                Spr_Sheet.Rows(0, Spr_Sheet.RowCount - 1).ResetHeight()
-                Spr_VariableList.Columns(0, Spr_VariableList.ColumnCount - 1).ResetWidth()
+                DataSheet.Columns(0, DataSheet.ColumnCount - 1).ResetWidth()
+                DataSheet.Rows(0, DataSheet.RowCount - 1).ResetHeight()
+                VarInfoSheet.Columns(0, VarInfoSheet.ColumnCount - 1).ResetWidth()
             Case Else
                 Dim UseShortest As Boolean
                 ' Type 1 fits without UseShortest; any type other than 0 or 1 fits with it.
@@ -52,29 +52,29 @@ Partial Public NotInheritable Class GridForm
                     UseShortest = True
                 End If
 
-                Spr_Sheet.Columns(0, Spr_Sheet.ColumnCount - 1).ResetWidth()
-                Spr_VariableList.Columns(0, Spr_VariableList.ColumnCount - 1).ResetWidth()
+                DataSheet.Columns(0, DataSheet.ColumnCount - 1).ResetWidth()
+                VarInfoSheet.Columns(0, VarInfoSheet.ColumnCount - 1).ResetWidth()
                 ' Columns are fitted one at a time using 1-based column numbers. The variable-list
                 ' widths copy the sheet widths so both stay aligned.
                 For i As Integer = 0 To ReportSettings.SortColumnIndex - 1
                     ExportHelpers.SetStatusBox("Resizing column " & CStr(i + 1) & " of " & CStr(ReportSettings.SortColumnIndex), False, True)
-                    Spr_Sheet.Columns(i).Width = ExportHelpers.AutoFitColumnWidth(Spr_Sheet, i + 1, UseShortest, True, 0)
-                    Spr_VariableList.Columns(i).Width = Spr_Sheet.Columns(i).Width
+                    DataSheet.Columns(i).Width = ExportHelpers.AutoFitColumnWidth(DataSheet, i + 1, UseShortest, True, 0)
+                    VarInfoSheet.Columns(i).Width = DataSheet.Columns(i).Width
                 Next i
                 ExportHelpers.SetStatusBox("Resizing rows", False, True)
 
 
-                Dim defaultRowHeight As Integer = Spr_Sheet.Rows.Default.Height
+                Dim defaultRowHeight As Integer = DataSheet.Rows.Default.Height
                 ' The height comes from row 0, never smaller than the default, and is applied to
                 ' every non-empty row. Max(..., 0) keeps the range valid when no rows are filled.
-                Dim rowHeight As Integer = MathHelper.Max(defaultRowHeight, Spr_Sheet.GetPreferredRowHeight(0, True))
-                Spr_Sheet.Rows(0, MathHelper.Max(Spr_Sheet.NonEmptyRowCount - 1, 0)).Height = rowHeight
+                Dim rowHeight As Integer = MathHelper.Max(defaultRowHeight, DataSheet.GetPreferredRowHeight(0, True))
+                DataSheet.Rows(0, MathHelper.Max(DataSheet.NonEmptyRowCount - 1, 0)).Height = rowHeight
 
         End Select
 
         ExportHelpers.SetStatusBox("", False, True)
 
-        Spr.ResumeLayout()
+        FpSpread1.ResumeLayout()
 
     End Sub
 
@@ -89,18 +89,18 @@ Partial Public NotInheritable Class GridForm
         Dim FirstIndex As Integer = FirstCol - 1
 
         Try
-            Spr_Sheet.AddColumns(FirstIndex, NumCols)
+            DataSheet.AddColumns(FirstIndex, NumCols)
             For I As Integer = FirstIndex To LastCol - 1
                 Dim cell As ValueModule.ComboCellType
                 cell = New ValueModule.ComboCellType("", I + 1)
-                Spr_Sheet.Columns(I).CellType = cell
-                Spr_Sheet.Columns(I).Editor = ColumnEditor
+                DataSheet.Columns(I).CellType = cell
+                DataSheet.Columns(I).Editor = ColumnEditor
             Next I
 
 
-            Spr_VariableList.AddColumns(FirstIndex, NumCols)
+            VarInfoSheet.AddColumns(FirstIndex, NumCols)
             ' Notes hold one row per variable, so new columns become rows here.
-            Spr_VariableNotes.AddRows(FirstIndex, NumCols)
+            VarInfoSheetVertical.AddRows(FirstIndex, NumCols)
 
         Catch eOutOfMemory As System.OutOfMemoryException
             Dim Ret As DialogResult
@@ -148,8 +148,8 @@ Partial Public NotInheritable Class GridForm
         FormulaHelpers.ShiftRowIndices(FirstCol, NumCols)
 
         If Not VarInfoShowingFlag Or ViewMode = ImportSettings.ViewMode2.Hidden Then
-            Spr_Sheet.RowHeader.Columns(0).Width = FindRowLabelWidth()
-            Spr_VariableNotes.RowHeader.Columns(0).Width = Spr_Sheet.RowHeader.Columns(0).Width
+            DataSheet.RowHeader.Columns(0).Width = FindRowLabelWidth()
+            VarInfoSheetVertical.RowHeader.Columns(0).Width = DataSheet.RowHeader.Columns(0).Width
         End If
 
     End Sub
@@ -160,7 +160,7 @@ Partial Public NotInheritable Class GridForm
         FirstRow = FirstRow - 1
 
         Try
-            Spr_Sheet.AddRows(FirstRow, NumRows)
+            DataSheet.AddRows(FirstRow, NumRows)
 
         Catch eOutOfMemory As System.OutOfMemoryException
             Dim Ret As DialogResult
@@ -171,10 +171,10 @@ Partial Public NotInheritable Class GridForm
         End Try
 
         ReportSettings.CurrNRow = ReportSettings.CurrNRow + NumRows
-        If Not VarInfoShowingFlag And ViewMode = ImportSettings.ViewMode2.Hidden Then Spr_Sheet.RowHeader.Columns(0).Width = FindRowLabelWidth()
+        If Not VarInfoShowingFlag And ViewMode = ImportSettings.ViewMode2.Hidden Then DataSheet.RowHeader.Columns(0).Width = FindRowLabelWidth()
 
         ' The notes header always follows the sheet header width, even when it was not recomputed.
-        Spr_VariableNotes.RowHeader.Columns(0).Width = Spr_Sheet.RowHeader.Columns(0).Width
+        VarInfoSheetVertical.RowHeader.Columns(0).Width = DataSheet.RowHeader.Columns(0).Width
 
     End Sub
 
@@ -186,9 +186,9 @@ Partial Public NotInheritable Class GridForm
         ' set on entry.
         GrdFrmLoadedFlag = False
 
-        Spr_Sheet.RemoveColumns(FirstCol - 1, NumCols)
-        Spr_VariableList.RemoveColumns(FirstCol - 1, NumCols)
-        Spr_VariableNotes.RemoveRows(FirstCol - 1, NumCols)
+        DataSheet.RemoveColumns(FirstCol - 1, NumCols)
+        VarInfoSheet.RemoveColumns(FirstCol - 1, NumCols)
+        VarInfoSheetVertical.RemoveRows(FirstCol - 1, NumCols)
 
         ConfigureSpanCells()
 
@@ -225,12 +225,12 @@ Partial Public NotInheritable Class GridForm
                 If fromMainSpread Then
                     ' The viewport is taken from the spread that moved and applied to the other
                     ' one, so both show the same left column.
-                    Spr_VarInfo.ShowColumn(column, Spr.GetViewportLeftColumn(column), HorizontalPosition.Left)
+                    FpSpread2.ShowColumn(column, FpSpread1.GetViewportLeftColumn(column), HorizontalPosition.Left)
                 Else
-                    Spr.ShowColumn(column, Spr_VarInfo.GetViewportLeftColumn(column), HorizontalPosition.Left)
+                    FpSpread1.ShowColumn(column, FpSpread2.GetViewportLeftColumn(column), HorizontalPosition.Left)
                 End If
-                Spr_VarInfo.Refresh()
-                Spr.Refresh()
+                FpSpread2.Refresh()
+                FpSpread1.Refresh()
                 _scrollSyncActive = False
             End If
 
@@ -243,13 +243,13 @@ Partial Public NotInheritable Class GridForm
         Dim flagCell As ImportSettings.FlagCellType
         Dim notesCell As ImportSettings.FlagCellType
 
-        With Spr_VariableList
+        With VarInfoSheet
             .Cells(9, 0).ColumnSpan = .ColumnCount
             flagCell = New ImportSettings.FlagCellType(True)
             .Cells(9, 0).CellType = flagCell
         End With
 
-        With Spr_VariableNotes
+        With VarInfoSheetVertical
             .Cells(0, 9).RowSpan = .RowCount
             .Cells(0, 9).VerticalAlignment = CellVerticalAlignment.Top
             notesCell = New ImportSettings.FlagCellType(False)
@@ -270,7 +270,7 @@ Partial Public NotInheritable Class GridForm
             .TextOrientation = TextOrientation.TextHorizontal
             .Picture = DpiScaler.ResizeImage(ImageResources.Data_GoToCol, Scale, True)
         End With
-        With Spr_VariableNotes
+        With VarInfoSheetVertical
             .Columns(10).CellType = GoToButton
             .Columns(10).Font = New System.Drawing.Font("Arial", 7)
             .Columns(10).VerticalAlignment = CellVerticalAlignment.Center
@@ -285,9 +285,9 @@ Partial Public NotInheritable Class GridForm
             Dim Sh As SheetView
             Dim InSpread As FpSpread
             If ActivePane = ImportSettings.EditTarget.Grid Then
-                InSpread = Spr
+                InSpread = FpSpread1
             Else
-                InSpread = Spr_VarInfo
+                InSpread = FpSpread2
             End If
             Sh = InSpread.ActiveSheet
             _isApplyingEdit = True
@@ -304,14 +304,14 @@ Partial Public NotInheritable Class GridForm
 
             ' The undo manager applies the edit. Variable-info edits then run the same follow-up
             ' handlers as a direct cell change.
-            If Spr.UndoManager.PerformUndoAction(Ac) Then
-                If InSpread Is Spr_VarInfo Then
-                    If InSpread.ActiveSheet Is Spr_VariableList Then
+            If FpSpread1.UndoManager.PerformUndoAction(Ac) Then
+                If InSpread Is FpSpread2 Then
+                    If InSpread.ActiveSheet Is VarInfoSheet Then
                         Dim args As New SheetViewEventArgs(Sh.ActiveRowIndex, Sh.ActiveColumnIndex, 1, 1)
-                        HandleCellChanged(Spr_VarInfo, args)
+                        HandleCellChanged(FpSpread2, args)
                     Else
                         Dim e1 As New SheetViewEventArgs(Sh.ActiveRowIndex, Sh.ActiveColumnIndex, 1, 1)
-                        FillRangeValues(Spr_VarInfo, e1)
+                        FillRangeValues(FpSpread2, e1)
                     End If
                 End If
 
@@ -333,16 +333,16 @@ Partial Public NotInheritable Class GridForm
     Private Sub ToggleSplitterPanel()
 
         ' The panel counts as collapsed when the splitter sits at Panel1MinSize.
-        If spC0.SplitterDistance = spC0.Panel1MinSize Then
-            spC0.SplitterDistance = _lastSplitterDistance
+        If SplitContainer1.SplitterDistance = SplitContainer1.Panel1MinSize Then
+            SplitContainer1.SplitterDistance = _lastSplitterDistance
             FormulaViewButton.Image = DpiScaler.ResizeImage(ImageResources.Panel_Collapse_Dark, 1, True)
 
             ToolTipHelper.MakeToolTip(RightFormulaPanelToolTip, FormulaViewButton, ReportSettings.Tooltips(35))
             ShowLeftFormulaPanelMenu.Text = "Show Parent Node"
         Else
             ' The current distance is kept so that expanding restores it.
-            _lastSplitterDistance = spC0.SplitterDistance
-            spC0.SplitterDistance = spC0.Panel1MinSize
+            _lastSplitterDistance = SplitContainer1.SplitterDistance
+            SplitContainer1.SplitterDistance = SplitContainer1.Panel1MinSize
             FormulaViewButton.Image = DpiScaler.ResizeImage(ImageResources.Panel_Expand_Dark, 1, True)
 
             ToolTipHelper.MakeToolTip(RightFormulaPanelToolTip, FormulaViewButton, ReportSettings.Tooltips(34))
@@ -360,7 +360,7 @@ Partial Public NotInheritable Class GridForm
         ' hidden, and Context_Formula_Undo is left as it is.
         Select Case _cellSourceKind
             Case ImportSettings.EditMode.EnableActiveEvent
-                If spC0.SplitterDistance = spC0.Panel1MinSize Then
+                If SplitContainer1.SplitterDistance = SplitContainer1.Panel1MinSize Then
                     Context_Formula_ShowPanel.Visible = True
                     Context_Formula_HidePanel.Visible = False
                     Context_Formula_Separator.Visible = True
