@@ -12,7 +12,7 @@ Namespace BRAVATRO
         ''' Splitter moves raised while the form is loading or being updated are ignored; callers
         ''' clear GrdFrmLoadedFlag for that purpose.
         ''' </summary>
-        Private Sub OnSplitterMoved(ByVal sender As System.Object, ByVal e As System.Windows.Forms.SplitterEventArgs)
+        Private Sub OnSplitterMoved(ByVal sender As System.Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles SplitContainer1.SplitterMoved
             If Not GrdFrmLoadedFlag Then
                 Exit Sub
             End If

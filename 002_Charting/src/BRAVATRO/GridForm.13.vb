@@ -124,7 +124,7 @@ Partial Public NotInheritable Class GridForm
 
             ' Running the sort through the UndoManager makes it undoable. The last sort is saved
             ' and the command recorded only when it reports success.
-            If MainSpread().UndoManager.PerformUndoAction(sort) Then
+            If FpSpread1.UndoManager.PerformUndoAction(sort) Then
                 ReportSettings.SelectionCache.LastSortColumns = CType(ColumnRENLEVO.Clone, Integer())
                 ReportSettings.SelectionCache.LastSortAscending = CType(SortDirection.Clone, Boolean())
                 Call MacroRecorder.RecordCommand(5008)
@@ -168,7 +168,7 @@ Partial Public NotInheritable Class GridForm
 
             ' The main spread is refreshed only when spread 1 is selected.
             If FPSVIEditedFlag And ReportSettings.WhichSpread = 1 Then
-                MainSpread().Refresh()
+                FpSpread1.Refresh()
                 FPSVIEditedFlag = False
             End If
         End If
@@ -179,27 +179,31 @@ Partial Public NotInheritable Class GridForm
     ''' some action types along the way. Any exception is swallowed, so a failure leaves the menus
     ''' as last set.
     ''' </summary>
+    Private Sub OnUndoRedoComplete(ByVal sender As Object, ByVal e As System.EventArgs)
+        UpdateUndoRedo()
+    End Sub
+
     Public Sub UpdateUndoRedo()
         Try
 ' Control jumps back here whenever an entry has been moved or replaced, so the new top of the undo
 ' list is checked again from the start. The redo loop jumps here too, which runs the undo checks a
 ' second time.
 CheckUndoList:
-            If MainSpread().UndoManager.UndoList.Count > 0 Then
-                Dim UndoListSize As Integer = MainSpread().UndoManager.UndoList.Count
-                Dim UndoCommand As FarPoint.Win.Spread.UndoRedo.UndoAction = CType(MainSpread().UndoManager.UndoList.Item(UndoListSize - 1), FarPoint.Win.Spread.UndoRedo.UndoAction)
+            If FpSpread1.UndoManager.UndoList.Count > 0 Then
+                Dim UndoListSize As Integer = FpSpread1.UndoManager.UndoList.Count
+                Dim UndoCommand As FarPoint.Win.Spread.UndoRedo.UndoAction = CType(FpSpread1.UndoManager.UndoList.Item(UndoListSize - 1), FarPoint.Win.Spread.UndoRedo.UndoAction)
 
                 ' CellTextUndoAction2 entries are undone and moved to the redo list one after
                 ' another, so none is left on top of the undo list. If the list empties, the
                 ' restart takes the empty-list branch.
                 While UndoCommand.GetType Is GetType(CellTextUndoAction2)
                     Dim undone As Boolean = UndoCommand.Undo(UndoCommand)
-                    MainSpread().UndoManager.UndoList.Remove(UndoCommand)
+                    FpSpread1.UndoManager.UndoList.Remove(UndoCommand)
                     ' Inserting at Count - 1 places the action just below the current top of the
                     ' redo list, not on top of it.
-                    MainSpread().UndoManager.RedoList.Insert(MainSpread().UndoManager.RedoList.Count - 1, UndoCommand)
-                    If MainSpread().UndoManager.UndoList.Count > 0 Then
-                        UndoCommand = CType(MainSpread().UndoManager.UndoList.Item(MainSpread().UndoManager.UndoList.Count - 1), FarPoint.Win.Spread.UndoRedo.UndoAction)
+                    FpSpread1.UndoManager.RedoList.Insert(FpSpread1.UndoManager.RedoList.Count - 1, UndoCommand)
+                    If FpSpread1.UndoManager.UndoList.Count > 0 Then
+                        UndoCommand = CType(FpSpread1.UndoManager.UndoList.Item(FpSpread1.UndoManager.UndoList.Count - 1), FarPoint.Win.Spread.UndoRedo.UndoAction)
                     Else
                         GoTo CheckUndoList
                     End If
@@ -207,30 +211,30 @@ CheckUndoList:
 
                 If UndoCommand.GetType Is GetType(MultiRangeTransformUndoAction) Then
                     Dim undone As Boolean = UndoCommand.Undo(UndoCommand)
-                    MainSpread().UndoManager.UndoList.Remove(UndoCommand)
-                    MainSpread().UndoManager.RedoList.Insert(MainSpread().UndoManager.RedoList.Count - 1, UndoCommand)
+                    FpSpread1.UndoManager.UndoList.Remove(UndoCommand)
+                    FpSpread1.UndoManager.RedoList.Insert(FpSpread1.UndoManager.RedoList.Count - 1, UndoCommand)
                     GoTo CheckUndoList
                 ElseIf UndoCommand.GetType Is GetType(ReplaceUndoAction) Then
                     Dim undone As Boolean = UndoCommand.Undo(UndoCommand)
-                    MainSpread().UndoManager.UndoList.Remove(UndoCommand)
-                    MainSpread().UndoManager.RedoList.Insert(MainSpread().UndoManager.RedoList.Count - 1, UndoCommand)
+                    FpSpread1.UndoManager.UndoList.Remove(UndoCommand)
+                    FpSpread1.UndoManager.RedoList.Insert(FpSpread1.UndoManager.RedoList.Count - 1, UndoCommand)
                     GoTo CheckUndoList
                 ElseIf UndoCommand.GetType Is GetType(FarPoint.Win.Spread.UndoRedo.ZoomUndoAction) Then
-                    MainSpread().UndoManager.UndoList.Remove(UndoCommand)
+                    FpSpread1.UndoManager.UndoList.Remove(UndoCommand)
                     Exit Sub
                 ElseIf UndoCommand.GetType Is GetType(FarPoint.Win.Spread.UndoRedo.ColumnResizeUndoAction) Then
                     Dim NewUndoCommand As ColumnWidthUndoAction
                     Try
                         If ActivePane = ImportSettings.EditTarget.Grid Then
-                            NewUndoCommand = New ColumnWidthUndoAction(SelectSheet(), _otherSheetColumnWidths)
+                            NewUndoCommand = New ColumnWidthUndoAction(DataSheet, _otherSheetColumnWidths)
                         ElseIf ViewMode = ImportSettings.ViewMode2.Primary Then
-                            NewUndoCommand = New ColumnWidthUndoAction(PrimarySheet(), _otherSheetColumnWidths)
+                            NewUndoCommand = New ColumnWidthUndoAction(VarInfoSheet, _otherSheetColumnWidths)
                         Else
-                            NewUndoCommand = New ColumnWidthUndoAction(SecondarySheet(), _columnState)
+                            NewUndoCommand = New ColumnWidthUndoAction(VarInfoSheetVertical, _columnState)
                         End If
-                        MainSpread().UndoManager.UndoList.Remove(UndoCommand)
+                        FpSpread1.UndoManager.UndoList.Remove(UndoCommand)
                         UndoCommand = NewUndoCommand
-                        MainSpread().UndoManager.UndoList.Add(UndoCommand)
+                        FpSpread1.UndoManager.UndoList.Add(UndoCommand)
                     Catch Myerror As Exception
                     End Try
                 End If
@@ -253,15 +257,15 @@ CheckUndoList:
                             ' GetCellValue is passed row and column plus one, while the undo
                             ' action takes them unchanged. For row 0, column 2, the value is read
                             ' at 1, 3.
-                            CellItem = ExportHelpers.GetCellValue(SelectSheet(), _lastRow + 1, _columnIndex + 1)
-                            NewCellEdit = New CellEditUndoAction(SelectSheet(), _lastRow, _columnIndex, CellItem, _savedCellValue, SpotText)
+                            CellItem = ExportHelpers.GetCellValue(DataSheet, _lastRow + 1, _columnIndex + 1)
+                            NewCellEdit = New CellEditUndoAction(DataSheet, _lastRow, _columnIndex, CellItem, _savedCellValue, SpotText)
                         Else
                             CellItem = ExportHelpers.GetCellValue(ActiveSpread().ActiveSheet, ActiveSpread().ActiveSheet.ActiveRowIndex + 1, ActiveSpread().ActiveSheet.ActiveColumnIndex + 1)
                             NewCellEdit = New CellEditUndoAction(ActiveSpread().ActiveSheet, ActiveSpread().ActiveSheet.ActiveRowIndex, ActiveSpread().ActiveSheet.ActiveColumnIndex, CellItem, _savedCellValue, SpotText)
                         End If
-                        MainSpread().UndoManager.UndoList.Remove(UndoCommand)
+                        FpSpread1.UndoManager.UndoList.Remove(UndoCommand)
                         UndoCommand = NewCellEdit
-                        MainSpread().UndoManager.UndoList.Add(UndoCommand)
+                        FpSpread1.UndoManager.UndoList.Add(UndoCommand)
                     Catch Myerror As Exception
                     End Try
                 End If
@@ -296,32 +300,32 @@ CheckUndoList:
 
             Menu_Edit_Undo.Text = _originalUndoText
 
-            If Not MainSpread().UndoManager.RedoList Is Nothing Then
-                If MainSpread().UndoManager.RedoList.Count > 0 Then
-                    Dim RedoListSize As Integer = MainSpread().UndoManager.RedoList.Count
-                    Dim RedoCommand As FarPoint.Win.Spread.UndoRedo.UndoAction = CType(MainSpread().UndoManager.RedoList.Item(RedoListSize - 1), FarPoint.Win.Spread.UndoRedo.UndoAction)
+            If Not FpSpread1.UndoManager.RedoList Is Nothing Then
+                If FpSpread1.UndoManager.RedoList.Count > 0 Then
+                    Dim RedoListSize As Integer = FpSpread1.UndoManager.RedoList.Count
+                    Dim RedoCommand As FarPoint.Win.Spread.UndoRedo.UndoAction = CType(FpSpread1.UndoManager.RedoList.Item(RedoListSize - 1), FarPoint.Win.Spread.UndoRedo.UndoAction)
                     ' Matching CellTextUndoAction2 entries on top of the redo list are performed
                     ' again and moved back below the top of the undo list. The check then restarts
                     ' from the undo side.
                     Do While RedoCommand.GetType Is GetType(CellTextUndoAction2)
                         Dim UndoneRedo As Boolean = RedoCommand.PerformUndoAction(RedoCommand)
-                        MainSpread().UndoManager.RedoList.Remove(RedoCommand)
-                        MainSpread().UndoManager.UndoList.Insert(MainSpread().UndoManager.UndoList.Count - 1, RedoCommand)
-                        If MainSpread().UndoManager.RedoList.Count > 0 Then
-                            RedoCommand = CType(MainSpread().UndoManager.RedoList.Item(MainSpread().UndoManager.RedoList.Count - 1), FarPoint.Win.Spread.UndoRedo.UndoAction)
+                        FpSpread1.UndoManager.RedoList.Remove(RedoCommand)
+                        FpSpread1.UndoManager.UndoList.Insert(FpSpread1.UndoManager.UndoList.Count - 1, RedoCommand)
+                        If FpSpread1.UndoManager.RedoList.Count > 0 Then
+                            RedoCommand = CType(FpSpread1.UndoManager.RedoList.Item(FpSpread1.UndoManager.RedoList.Count - 1), FarPoint.Win.Spread.UndoRedo.UndoAction)
                         Else
                             GoTo CheckUndoList
                         End If
                     Loop
                     If RedoCommand.GetType Is GetType(MultiRangeTransformUndoAction) Then
                         Dim UndoneRedo As Boolean = RedoCommand.PerformUndoAction(RedoCommand)
-                        MainSpread().UndoManager.RedoList.Remove(RedoCommand)
-                        MainSpread().UndoManager.UndoList.Insert(MainSpread().UndoManager.UndoList.Count - 1, RedoCommand)
+                        FpSpread1.UndoManager.RedoList.Remove(RedoCommand)
+                        FpSpread1.UndoManager.UndoList.Insert(FpSpread1.UndoManager.UndoList.Count - 1, RedoCommand)
                         GoTo CheckUndoList
                     ElseIf RedoCommand.GetType Is GetType(ReplaceUndoAction) Then
                         Dim UndoneRedo As Boolean = RedoCommand.PerformUndoAction(RedoCommand)
-                        MainSpread().UndoManager.RedoList.Remove(RedoCommand)
-                        MainSpread().UndoManager.UndoList.Insert(MainSpread().UndoManager.UndoList.Count - 1, RedoCommand)
+                        FpSpread1.UndoManager.RedoList.Remove(RedoCommand)
+                        FpSpread1.UndoManager.UndoList.Insert(FpSpread1.UndoManager.UndoList.Count - 1, RedoCommand)
                         GoTo CheckUndoList
                     End If
                     If Not RedoCommand Is Nothing Then
@@ -363,12 +367,12 @@ CheckUndoList:
     ''' state.
     ''' </summary>
     Public Sub ResetUndo()
-        If MainSpread().UndoManager.UndoList IsNot Nothing Then
-            MainSpread().UndoManager.UndoList.Clear()
+        If FpSpread1.UndoManager.UndoList IsNot Nothing Then
+            FpSpread1.UndoManager.UndoList.Clear()
         End If
 
-        If MainSpread().UndoManager.RedoList IsNot Nothing Then
-            MainSpread().UndoManager.RedoList.Clear()
+        If FpSpread1.UndoManager.RedoList IsNot Nothing Then
+            FpSpread1.UndoManager.RedoList.Clear()
         End If
         _originalUndoText = StringTable2.GetText(120213)
         _redoMenuText = StringTable2.GetText(191705)

@@ -32,53 +32,53 @@ Namespace BRAVATRO
             Select Case ErrType
                 Case FocusTarget.PreviewSheet
                     Dim GV As FarPoint.Win.Spread.SheetView
-                    GV = VarGridGetActiveSheet()
-                    If VarGridSpread().GetViewportLeftColumn(0) > GV.ActiveColumnIndex Or VarGridSpread().GetViewportRightColumn(0) < GV.ActiveColumnIndex Then
-                        VarGridSpread().ShowColumn(0, GV.ActiveColumnIndex, FarPoint.Win.Spread.HorizontalPosition.Center)
+                    GV = FpSpread2.ActiveSheet
+                    If FpSpread2.GetViewportLeftColumn(0) > GV.ActiveColumnIndex Or FpSpread2.GetViewportRightColumn(0) < GV.ActiveColumnIndex Then
+                        FpSpread2.ShowColumn(0, GV.ActiveColumnIndex, FarPoint.Win.Spread.HorizontalPosition.Center)
                         SyncColumnView(True, 0)
                     End If
-                    If VarGridSpread().GetViewportTopRow(0) > GV.ActiveRowIndex Or VarGridSpread().GetViewportBottomRow(0) < GV.ActiveRowIndex Then
-                        VarGridSpread().ShowRow(0, GV.ActiveRowIndex, FarPoint.Win.Spread.VerticalPosition.Center)
+                    If FpSpread2.GetViewportTopRow(0) > GV.ActiveRowIndex Or FpSpread2.GetViewportBottomRow(0) < GV.ActiveRowIndex Then
+                        FpSpread2.ShowRow(0, GV.ActiveRowIndex, FarPoint.Win.Spread.VerticalPosition.Center)
                     End If
                     GV = Nothing
-                    VarGridSpread().Focus()
+                    FpSpread2.Focus()
                 Case FocusTarget.SecondarySheet
                     If VarInfoShowingFlag = False Then
                         VarInfoManuallyShowAllInfo()
                     End If
                     Dim GV As FarPoint.Win.Spread.SheetView
-                    GV = TranVarGridGetActiveSheet()
+                    GV = FpSpread2.ActiveSheet
                     If ViewMode = ViewMode2.Primary Then
-                        If DataGridSpread().GetViewportLeftColumn(0) > GV.ActiveColumnIndex Or DataGridSpread().GetViewportRightColumn(0) < GV.ActiveColumnIndex Then
-                            DataGridSpread().ShowColumn(0, GV.ActiveColumnIndex, FarPoint.Win.Spread.HorizontalPosition.Center)
+                        If FpSpread1.GetViewportLeftColumn(0) > GV.ActiveColumnIndex Or FpSpread1.GetViewportRightColumn(0) < GV.ActiveColumnIndex Then
+                            FpSpread1.ShowColumn(0, GV.ActiveColumnIndex, FarPoint.Win.Spread.HorizontalPosition.Center)
                             SyncColumnView(True, 0)
                         End If
-                        If DataGridSpread().GetViewportTopRow(0) > GV.ActiveRowIndex Or DataGridSpread().GetViewportBottomRow(0) < GV.ActiveRowIndex Then
-                            DataGridSpread().ShowRow(0, GV.ActiveRowIndex, FarPoint.Win.Spread.VerticalPosition.Center)
+                        If FpSpread1.GetViewportTopRow(0) > GV.ActiveRowIndex Or FpSpread1.GetViewportBottomRow(0) < GV.ActiveRowIndex Then
+                            FpSpread1.ShowRow(0, GV.ActiveRowIndex, FarPoint.Win.Spread.VerticalPosition.Center)
                         End If
                     Else
                         ' Column and row are handed over in swapped order, here and in the
                         ' selection copy, because the two sheets hold the same data transposed: a
                         ' row on one is a column on the other. The scroll checks below swap them
                         ' too.
-                        VarDataGetActiveSheet().SetActiveCell(GV.ActiveColumnIndex, GV.ActiveRowIndex)
+                        DataSheet.SetActiveCell(GV.ActiveColumnIndex, GV.ActiveRowIndex)
                         ' Clearing first makes the target's selection an exact copy rather than a
                         ' union with what was there.
-                        VarDataGetActiveSheet().Models.Selection.ClearSelection()
+                        DataSheet.Models.Selection.ClearSelection()
                         For i = 0 To GV.SelectionCount - 1
                             TempRange = GV.Models.Selection(i)
-                            VarDataGetActiveSheet().Models.Selection.AddSelection(TempRange.Column, TempRange.Row, TempRange.ColumnCount, TempRange.RowCount)
+                            DataSheet.Models.Selection.AddSelection(TempRange.Column, TempRange.Row, TempRange.ColumnCount, TempRange.RowCount)
                             TempRange = Nothing
                         Next i
-                        If DataGridSpread().GetViewportLeftColumn(0) > GV.ActiveRowIndex Or DataGridSpread().GetViewportRightColumn(0) < GV.ActiveRowIndex Then
-                            DataGridSpread().ShowColumn(0, GV.ActiveRowIndex, FarPoint.Win.Spread.HorizontalPosition.Center)
+                        If FpSpread1.GetViewportLeftColumn(0) > GV.ActiveRowIndex Or FpSpread1.GetViewportRightColumn(0) < GV.ActiveRowIndex Then
+                            FpSpread1.ShowColumn(0, GV.ActiveRowIndex, FarPoint.Win.Spread.HorizontalPosition.Center)
                         End If
-                        If DataGridSpread().GetViewportTopRow(0) > GV.ActiveColumnIndex Or DataGridSpread().GetViewportBottomRow(0) < GV.ActiveColumnIndex Then
-                            DataGridSpread().ShowRow(0, GV.ActiveColumnIndex, FarPoint.Win.Spread.VerticalPosition.Center)
+                        If FpSpread1.GetViewportTopRow(0) > GV.ActiveColumnIndex Or FpSpread1.GetViewportBottomRow(0) < GV.ActiveColumnIndex Then
+                            FpSpread1.ShowRow(0, GV.ActiveColumnIndex, FarPoint.Win.Spread.VerticalPosition.Center)
                         End If
                     End If
                     GV = Nothing
-                    DataGridSpread().Focus()
+                    FpSpread1.Focus()
                 Case FocusTarget.MainSheet
 
                     If VarInfoShowingFlag = False Then
@@ -86,40 +86,40 @@ Namespace BRAVATRO
                     End If
 
                     Dim GV As FarPoint.Win.Spread.SheetView
-                    GV = VarDataGetActiveSheet()
+                    GV = DataSheet
                     If ViewMode = ViewMode2.Primary Then
                         ' The same transposed copy, in the other direction.
-                        TranVarGridGetActiveSheet().SetActiveCell(GV.ActiveColumnIndex, GV.ActiveRowIndex)
-                        TranVarGridGetActiveSheet().Models.Selection.ClearSelection()
+                        FpSpread2.ActiveSheet.SetActiveCell(GV.ActiveColumnIndex, GV.ActiveRowIndex)
+                        FpSpread2.ActiveSheet.Models.Selection.ClearSelection()
                         For j = 0 To GV.SelectionCount - 1
                             TempRange = GV.Models.Selection(j)
-                            TranVarGridGetActiveSheet().Models.Selection.AddSelection(TempRange.Column, TempRange.Row, TempRange.ColumnCount, TempRange.RowCount)
+                            FpSpread2.ActiveSheet.Models.Selection.AddSelection(TempRange.Column, TempRange.Row, TempRange.ColumnCount, TempRange.RowCount)
                             TempRange = Nothing
                         Next j
-                        If DataGridSpread().GetViewportLeftColumn(0) > GV.ActiveRowIndex Or DataGridSpread().GetViewportRightColumn(0) < GV.ActiveRowIndex Then
-                            DataGridSpread().ShowColumn(0, GV.ActiveRowIndex, FarPoint.Win.Spread.HorizontalPosition.Center)
+                        If FpSpread1.GetViewportLeftColumn(0) > GV.ActiveRowIndex Or FpSpread1.GetViewportRightColumn(0) < GV.ActiveRowIndex Then
+                            FpSpread1.ShowColumn(0, GV.ActiveRowIndex, FarPoint.Win.Spread.HorizontalPosition.Center)
                             SyncColumnView(True, 0)
                         End If
-                        If DataGridSpread().GetViewportTopRow(0) > GV.ActiveColumnIndex Or DataGridSpread().GetViewportBottomRow(0) < GV.ActiveColumnIndex Then
-                            DataGridSpread().ShowRow(0, GV.ActiveColumnIndex, FarPoint.Win.Spread.VerticalPosition.Center)
+                        If FpSpread1.GetViewportTopRow(0) > GV.ActiveColumnIndex Or FpSpread1.GetViewportBottomRow(0) < GV.ActiveColumnIndex Then
+                            FpSpread1.ShowRow(0, GV.ActiveColumnIndex, FarPoint.Win.Spread.VerticalPosition.Center)
                         End If
 
                     Else
-                        If DataGridSpread().GetViewportLeftColumn(0) > GV.ActiveColumnIndex Or DataGridSpread().GetViewportRightColumn(0) < GV.ActiveColumnIndex Then
-                            DataGridSpread().ShowColumn(0, GV.ActiveColumnIndex, FarPoint.Win.Spread.HorizontalPosition.Center)
+                        If FpSpread1.GetViewportLeftColumn(0) > GV.ActiveColumnIndex Or FpSpread1.GetViewportRightColumn(0) < GV.ActiveColumnIndex Then
+                            FpSpread1.ShowColumn(0, GV.ActiveColumnIndex, FarPoint.Win.Spread.HorizontalPosition.Center)
                         End If
-                        If DataGridSpread().GetViewportTopRow(0) > GV.ActiveRowIndex Or DataGridSpread().GetViewportBottomRow(0) < GV.ActiveRowIndex Then
-                            DataGridSpread().ShowRow(0, GV.ActiveRowIndex, FarPoint.Win.Spread.VerticalPosition.Center)
+                        If FpSpread1.GetViewportTopRow(0) > GV.ActiveRowIndex Or FpSpread1.GetViewportBottomRow(0) < GV.ActiveRowIndex Then
+                            FpSpread1.ShowRow(0, GV.ActiveRowIndex, FarPoint.Win.Spread.VerticalPosition.Center)
                         End If
                     End If
                     GV = Nothing
-                    DataGridSpread().Focus()
+                    FpSpread1.Focus()
             End Select
 
             ' This is set for every ErrType, including values that match no Case.
             _activeCellSynced = True
         End Sub
-        Private Sub ZoomInClicked(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs)
+        Private Sub ZoomInClicked(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles ZoomInButton.Click
             Dim MyTest As Integer
             IsZoomRepeating = True
             ZoomInButton().BackgroundImage = DpiScaler.ResizeImage(ImageResources.Zoom_Plus_Red, 1, True)
@@ -219,7 +219,7 @@ Namespace BRAVATRO
                 End If
             Loop
         End Sub
-        Private Sub ZoomOutClicked(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs)
+        Private Sub ZoomOutClicked(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles ZoomOutButton.Click
             Dim MyTest As Integer
             IsZoomRepeating = True
             ZoomOutButton().BackgroundImage = DpiScaler.ResizeImage(ImageResources.Zoom_Minus_Red, 1, True)
@@ -311,7 +311,7 @@ Namespace BRAVATRO
                 End If
             Loop
         End Sub
-        Private Sub UpdateZoomText(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs)
+        Private Sub UpdateZoomText(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles TrackBarZoomSlider.ValueChanged
             Dim MyTest As Integer
 
             ' The slider runs on two scales that meet at 1000. Values 400 to 1000 give 40% to 100%
@@ -357,8 +357,8 @@ Namespace BRAVATRO
             End If
         End Sub
         Private Sub ApplyZoom(ByVal NewZoom As Single)
-            VarGridSpread().ZoomFactor = NewZoom / 100
-            DataGridSpread().ZoomFactor = NewZoom / 100
+            FpSpread2.ZoomFactor = NewZoom / 100
+            FpSpread1.ZoomFactor = NewZoom / 100
             DefaultScale = NewZoom / 100
             CreateGoToColButton(DefaultScale)
 
@@ -378,7 +378,7 @@ Namespace BRAVATRO
             SavedLastRow = CInt(BaseHeight * ExRatio)
 
             ' The splitter moves in steps of one default row height at the current ratio.
-            GridSplitContainer().SplitterIncrement = CInt(TranVarGridGetActiveSheet().Rows.Default.Height * ExRatio)
+            GridSplitContainer().SplitterIncrement = CInt(FpSpread2.ActiveSheet.Rows.Default.Height * ExRatio)
             NextRow = PanelMinSize + 1
             GridSplitContainer().Panel1MinSize = PanelMinSize
             If ViewMode = ViewMode2.Primary Then
@@ -410,7 +410,7 @@ Namespace BRAVATRO
             ' This reads the zoom back from the sheet and only updates the slider and text;
             ' ApplyZoom is not called here. A ZoomFactor of 1.5 gives 1150, and the clamps keep
             ' the slider within 400 to 1900.
-            MyTest = CInt(VarGridSpread().ZoomFactor * 100)
+            MyTest = CInt(FpSpread2.ZoomFactor * 100)
             If MyTest > 400 Then MyTest = 400
             If MyTest < 40 Then MyTest = 40
 

@@ -64,6 +64,9 @@ Partial Public NotInheritable Class GridForm
         For Each Item As ToolStripItem In Me.Menu_Edit_Creativity.Items
             AttachContextHandlers(Item, MenuHelpers.MenuKind.Context)
         Next
+        For Each Item As ToolStripItem In Me.Menu_Data.DropDownItems
+            AttachContextHandlers(Item, MenuHelpers.MenuKind.Data)
+        Next
 
         ' Gives indices 0 to 16.
         ReDim MnuWindow(16)

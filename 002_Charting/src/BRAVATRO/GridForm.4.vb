@@ -61,7 +61,7 @@ Namespace BRAVATRO
         ''' Copy-with-filter also depends on Context, which must be set before this runs in that
         ''' mode.
         ''' </summary>
-        Private Sub UpdateEditMenuState(d As Object, e As EventArgs)
+        Private Sub UpdateEditMenuState(d As Object, e As EventArgs) Handles Menu_Edit.DropDownOpening
             If _cellSourceKind = Charting.ImportSettings.EditMode.SelectWholeCols Then
                 Menu_Edit_CopyWithFilter.Enabled = Context.CopyWithFilterEnabled
                 Menu_Edit_Delete.Enabled = True
@@ -76,7 +76,7 @@ Namespace BRAVATRO
                 Menu_Edit_Replace.Enabled = False
             End If
         End Sub
-        Private Sub OnComboMenuClick(d As Object, e As EventArgs)
+        Private Sub OnComboMenuClick(d As Object, e As EventArgs) Handles Menu_View_ZoomIn.Click, Menu_View_ZoomOut.Click, Menu_View_FitColumns.Click, Menu_View_FitRows.Click, Menu_View_ResetZoom.Click, Menu_View_Splitter.Click, Menu_View_FreezePanes.Click, Menu_Data_Zoom_40.Click, Menu_Data_Zoom_50.Click, Menu_Data_Zoom_75.Click, Menu_Data_Zoom_100.Click, Menu_Data_Zoom_125.Click, Menu_Data_Zoom_150.Click, Menu_Data_Zoom_200.Click, Menu_Data_Zoom_300.Click, Menu_Data_Zoom_400.Click
             System.Windows.Forms.Application.DoEvents()
 
             Select Case CType(d, System.Windows.Forms.ToolStripMenuItem).Name
@@ -99,7 +99,7 @@ Namespace BRAVATRO
         ''' Each check uses exact equality against the preset factor. Any other zoom, such as one
         ''' set by typing or fitting, leaves every item unchecked.
         ''' </summary>
-        Private Sub UpdateZoomMenuChecks(d As Object, e As EventArgs)
+        Private Sub UpdateZoomMenuChecks(d As Object, e As EventArgs) Handles Menu_Data_Zoom.DropDownOpening
             Menu_Data_Zoom_40.Checked = Me.FpSpread1.ZoomFactor = 0.4!
             Menu_Data_Zoom_50.Checked = Me.FpSpread1.ZoomFactor = 0.5!
             Menu_Data_Zoom_75.Checked = Me.FpSpread1.ZoomFactor = 0.75!
@@ -110,7 +110,7 @@ Namespace BRAVATRO
             Menu_Data_Zoom_300.Checked = Me.FpSpread1.ZoomFactor = 3.0!
             Menu_Data_Zoom_400.Checked = Me.FpSpread1.ZoomFactor = 4.0!
         End Sub
-        Private Sub OnDataMenuClick(d As Object, e As EventArgs)
+        Private Sub OnDataMenuClick(d As Object, e As EventArgs) Handles Context_Data_VariableInfo_Name.Click, Context_Data_LabelsList.Click, Context_Data_Transformations_PreSet.Click
             System.Windows.Forms.Application.DoEvents()
 
             Select Case CType(d, System.Windows.Forms.ToolStripMenuItem).Name

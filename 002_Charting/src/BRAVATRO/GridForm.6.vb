@@ -402,9 +402,9 @@ Namespace BRAVATRO
                      ' active row is used instead of the active column.
                      SelectedVariables(1) = GetDataSheet().ActiveColumnIndex + 1
                   ElseIf ViewMode = ImportSettings.ViewMode2.Primary Then
-                     SelectedVariables(1) = GetVarInfoSheet().ActiveColumnIndex + 1
+                     SelectedVariables(1) = VarInfoSheet.ActiveColumnIndex + 1
                   Else
-                     SelectedVariables(1) = GetVarInfoRowSheet().ActiveRowIndex + 1
+                     SelectedVariables(1) = VarInfoSheetVertical.ActiveRowIndex + 1
                   End If
 
                   Answer = VarSelFrm.PromptForVariable( _
@@ -520,8 +520,8 @@ Namespace BRAVATRO
                      CType(GetVarInfoSpread(), Control).Focus()
                      ' The same position is set in both var info layouts, with row and column
                      ' swapped, so whichever layout is shown lands on the same variable.
-                     GetVarInfoSheet().SetActiveCell(6, ActiveColSpread)
-                     GetVarInfoRowSheet().SetActiveCell(ActiveColSpread, 6)
+                     VarInfoSheet.SetActiveCell(6, ActiveColSpread)
+                     VarInfoSheetVertical.SetActiveCell(ActiveColSpread, 6)
                   End If
 
                Case 17

@@ -311,7 +311,7 @@ Partial Public NotInheritable Class GridForm
         RowFilterState.FormatString = StringTable2.GetText(171782)
     End Sub
 
-    Private Sub OnSpreadDoubleClick(sender As Object, e As MouseEventArgs)
+    Private Sub OnSpreadDoubleClick(sender As Object, e As MouseEventArgs) Handles FpSpread1.MouseDoubleClick
         ' Reacts only to the second click of a left-button double-click.
         If e.Clicks = 2 And e.Button = MouseButtons.Left Then
             ' Hit testing uses FpSpread1's coordinates. Hits outside the column header are

@@ -24,7 +24,7 @@ Namespace BRAVATRO
         Private _originalUndoText As String
         Friend _editState As ImportSettings.FocusTarget
 
-        Friend Sub HandleActiveCellChanged(ByVal sender As Object, ByVal e As SheetViewEventArgs)
+        Friend Sub HandleActiveCellChanged(ByVal sender As Object, ByVal e As SheetViewEventArgs) Handles DataSheet.ActiveCellChanged
             ' While changes are suppressed, only the pending marker is set, and none of the work
             ' below runs.
             If ReportSettings.SuppressGridChanged Then
@@ -58,7 +58,7 @@ Namespace BRAVATRO
             End If
         End Sub
 
-        Private Sub SyncPrimaryViewports(ByVal sender As Object, ByVal e As ColumnViewportWidthChangedEventArgs)
+        Private Sub SyncPrimaryViewports(ByVal sender As Object, ByVal e As ColumnViewportWidthChangedEventArgs) Handles FpSpread1.ColumnViewportWidthChanged
             If ViewMode = ImportSettings.ViewMode2.Primary Then
                 ' Only one viewport is added or removed per event, at the same index as the one
                 ' that changed, so the counts match again when they differed by one.
@@ -77,7 +77,7 @@ Namespace BRAVATRO
             End If
         End Sub
 
-        Private Sub HandleEditStartPrimary(ByVal sender As Object, ByVal e As System.EventArgs)
+        Private Sub HandleEditStartPrimary(ByVal sender As Object, ByVal e As System.EventArgs) Handles FpSpread1.EditModeOn
             ' This must be paired with the RemoveHandler at edit end, or each new edit would add
             ' another MouseDown handler to the editor.
             AddHandler FpSpread1.EditingControl.MouseDown, AddressOf FpSpread1_EditorMouseDown
@@ -102,7 +102,7 @@ Namespace BRAVATRO
             SetSpread(RefSpread)
         End Sub
 
-        Private Sub HandleEditEndPrimary(ByVal sender As Object, ByVal e As System.EventArgs)
+        Private Sub HandleEditEndPrimary(ByVal sender As Object, ByVal e As System.EventArgs) Handles FpSpread1.EditModeOff
             ' Detaches the handler that HandleEditStartPrimary attached.
             RemoveHandler FpSpread1.EditingControl.MouseDown, AddressOf FpSpread1_EditorMouseDown
 
@@ -140,7 +140,7 @@ Namespace BRAVATRO
             SetSpread(RefSpread)
         End Sub
 
-        Private Sub PopulateContextMenu(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+        Private Sub PopulateContextMenu(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Menu_Edit_Data.Opening
             Context_Edit_Undo.Text = Menu_Edit_Undo.Text
             Toolbar_Edit_Undo.Text = Toolbar_Undo.Text
             ' The label shows a 1-based column number, so ActiveColumnIndex 0 reads as column 1.
@@ -171,7 +171,7 @@ Namespace BRAVATRO
             End If
         End Sub
 
-        Private Sub HandleCellChanged(ByVal sender As Object, ByVal e As SheetViewEventArgs)
+        Private Sub HandleCellChanged(ByVal sender As Object, ByVal e As SheetViewEventArgs) Handles VarInfoSheet.CellChanged
             If GrdFrmLoadedFlag Then
                 Dim Col As Integer
                 ' FillRangeValues copies back only while this flag or IsSelectionMode is set, so
@@ -242,7 +242,7 @@ Namespace BRAVATRO
             End If
         End Sub
 
-        Private Sub FillRangeValues(ByVal sender As Object, ByVal e As SheetViewEventArgs)
+        Private Sub FillRangeValues(ByVal sender As Object, ByVal e As SheetViewEventArgs) Handles VarInfoSheetVertical.CellChanged
             If GrdFrmLoadedFlag Then
                 If UpdateFPSVIShortFlag Or IsSelectionMode Then
                     If IsSelectionMode AndAlso _editState = ImportSettings.FocusTarget.None Then
@@ -262,7 +262,7 @@ Namespace BRAVATRO
             End If
         End Sub
 
-        Private Sub SyncSecondaryViewports(ByVal sender As Object, ByVal e As ColumnViewportWidthChangedEventArgs)
+        Private Sub SyncSecondaryViewports(ByVal sender As Object, ByVal e As ColumnViewportWidthChangedEventArgs) Handles FpSpread2.ColumnViewportWidthChanged
             If ViewMode = ImportSettings.ViewMode2.Primary Then
                 ' This mirrors SyncPrimaryViewports in the other direction. Both run only in
                 ' Primary view.
@@ -279,7 +279,7 @@ Namespace BRAVATRO
             End If
         End Sub
 
-        Private Sub HandleEditStartSecondary(ByVal sender As Object, ByVal e As EventArgs)
+        Private Sub HandleEditStartSecondary(ByVal sender As Object, ByVal e As EventArgs) Handles FpSpread2.EditModeOn
             AddHandler FpSpread2.EditingControl.MouseDown, AddressOf FpSpread2_EditorMouseDown
 
             'Disable all the menu items
@@ -303,7 +303,18 @@ Namespace BRAVATRO
             SetVarInfoSpread(RefSpread)
         End Sub
 
-        Private Sub HandleEditEndSecondary(ByVal sender As Object, ByVal e As EventArgs)
+        ' A click in a cell editor makes the editor's text the source of cut, copy and paste.
+        Private Sub FpSpread1_EditorMouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
+            ActivePane = ImportSettings.EditTarget.Grid
+            _cellSourceKind = ImportSettings.EditMode.TextBox
+        End Sub
+
+        Private Sub FpSpread2_EditorMouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
+            ActivePane = ImportSettings.EditTarget.VarInfo
+            _cellSourceKind = ImportSettings.EditMode.TextBox
+        End Sub
+
+        Private Sub HandleEditEndSecondary(ByVal sender As Object, ByVal e As EventArgs) Handles FpSpread2.EditModeOff
             RemoveHandler FpSpread2.EditingControl.MouseDown, AddressOf FpSpread2_EditorMouseDown
 
             'fix for issue 17232
@@ -338,7 +349,7 @@ Namespace BRAVATRO
             SetVarInfoSpread(RefSpread)
         End Sub
 
-        Private Sub FetchScrollTip(ByVal sender As Object, ByVal e As ScrollTipFetchEventArgs)
+        Private Sub FetchScrollTip(ByVal sender As Object, ByVal e As ScrollTipFetchEventArgs) Handles FpSpread1.ScrollTipFetch
             If ViewMode = ImportSettings.ViewMode2.Primary Then
                 ' A Row of -1 takes the tip from a column label. Otherwise the label at e.Row - 1
                 ' is used.
@@ -358,7 +369,7 @@ Namespace BRAVATRO
             End If
         End Sub
 
-        Private Sub PopulateViewInfoMenu(ByVal sender As Object, ByVal e As CancelEventArgs)
+        Private Sub PopulateViewInfoMenu(ByVal sender As Object, ByVal e As CancelEventArgs) Handles Menu_Edit_Orig.Opening
             Context_EditVI_Undo.Text = Menu_Edit_Undo.Text
             Toolbar_EditVI_Undo.Text = Toolbar_Undo.Text
 

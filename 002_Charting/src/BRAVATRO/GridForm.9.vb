@@ -176,7 +176,7 @@ Partial Public NotInheritable Class GridForm
 
    End Sub
 
-   Private Sub OnColumnWidthChanging(ByVal sender As Object, ByVal e As FarPoint.Win.Spread.ColumnWidthChangingEventArgs)
+   Private Sub OnColumnWidthChanging(ByVal sender As Object, ByVal e As FarPoint.Win.Spread.ColumnWidthChangingEventArgs) Handles FpSpread1.ColumnWidthChanging
 
         Dim ColumnWidthChange As ValueModule.ColumnWidthState
         Dim i, j, m As Integer

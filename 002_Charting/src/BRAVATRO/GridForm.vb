@@ -19,6 +19,43 @@ Partial Public NotInheritable Class GridForm
 
 	Private _lastSplitterDistance As Integer
 
+	' The grid and the variable-information spread and the data sheet, as the edit commands read
+	' and write them back.
+	Private Function GetSpread() As FarPoint.Win.Spread.FpSpread
+		Return FpSpread1
+	End Function
+
+	Private Sub SetSpread(ByVal Value As FarPoint.Win.Spread.FpSpread)
+		FpSpread1 = Value
+	End Sub
+
+	Private Function GetVarInfoSpread() As FarPoint.Win.Spread.FpSpread
+		Return FpSpread2
+	End Function
+
+	Private Sub SetVarInfoSpread(ByVal Value As FarPoint.Win.Spread.FpSpread)
+		FpSpread2 = Value
+	End Sub
+
+	Private Function GetDataSheet() As FarPoint.Win.Spread.SheetView
+		Return DataSheet
+	End Function
+
+	Private Sub SetDataSheet(ByVal Value As FarPoint.Win.Spread.SheetView)
+		DataSheet = Value
+	End Sub
+
+	' The spread of the pane that has the focus.
+	Private Function ActiveSpread() As FarPoint.Win.Spread.FpSpread
+		If ActivePane = ImportSettings.EditTarget.Grid Then Return FpSpread1
+		Return FpSpread2
+	End Function
+
+	' The cell editor of that spread, while a cell is being edited.
+	Private Function GetEditTextBox() As System.Windows.Forms.TextBoxBase
+		Return CType(ActiveSpread().EditingControl, System.Windows.Forms.TextBoxBase)
+	End Function
+
 	'----------------------------------------------------------------
 	Private Sub HandleFormLoad(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 

@@ -277,7 +277,7 @@ Partial Public NotInheritable Class GridForm
         End With
     End Sub
 
-    Private Sub ApplyTextEdit(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ApplyTextEdit(ByVal sender As Object, ByVal e As System.EventArgs) Handles Context_FormulaCombo.Leave
 
         ' Called when the formula combobox is changed.
 
@@ -354,7 +354,7 @@ Partial Public NotInheritable Class GridForm
 
     End Sub
 
-    Private Sub OnMenuOpening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub OnMenuOpening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Context_EditSSGrd_Formula.Opening
 
         ' The panel items match the splitter state. In the Disable and Ignore modes they are
         ' hidden, and Context_Formula_Undo is left as it is.
