@@ -1898,14 +1898,14 @@ Partial Public NotInheritable Class GridForm
         Me.SplitContainer1.Panel1.Controls.Add(Me.TabPanel)
         Me.SplitContainer1.Panel2.Controls.Add(Me.GridSplitContainer)
         Me.SplitContainer1.Panel2.Controls.Add(Me.FormulaBarPanel)
+        Me.SplitContainer1.Location = New System.Drawing.Point(0, 0)
+        Me.SplitContainer1.Size = New System.Drawing.Size(1330, 830)
         Me.SplitContainer1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.SplitContainer1.Orientation = System.Windows.Forms.Orientation.Horizontal
         Me.SplitContainer1.Panel1MinSize = 41
         Me.SplitContainer1.SplitterDistance = 41
         Me.SplitContainer1.SplitterIncrement = 10
-        Me.SplitContainer1.Location = New System.Drawing.Point(0, 0)
         Me.SplitContainer1.Name = "SplitContainer1"
-        Me.SplitContainer1.Size = New System.Drawing.Size(200, 100)
         Me.SplitContainer1.TabIndex = 0
         '
         'ToolbarPanel
@@ -2409,13 +2409,13 @@ Partial Public NotInheritable Class GridForm
         Me.GridSplitContainer.Panel1.Controls.Add(Me.FpSpread2)
         Me.GridSplitContainer.Panel1.Controls.Add(Me.ShortVIBar)
         Me.GridSplitContainer.Panel2.Controls.Add(Me.FpSpread1)
+        Me.GridSplitContainer.Location = New System.Drawing.Point(0, 0)
+        Me.GridSplitContainer.Size = New System.Drawing.Size(1330, 760)
         Me.GridSplitContainer.Dock = System.Windows.Forms.DockStyle.Fill
         Me.GridSplitContainer.Orientation = System.Windows.Forms.Orientation.Horizontal
         Me.GridSplitContainer.Panel1MinSize = 92
         Me.GridSplitContainer.SplitterDistance = 246
-        Me.GridSplitContainer.Location = New System.Drawing.Point(0, 0)
         Me.GridSplitContainer.Name = "GridSplitContainer"
-        Me.GridSplitContainer.Size = New System.Drawing.Size(200, 100)
         Me.GridSplitContainer.TabIndex = 0
         '
         'FormulaBarPanel

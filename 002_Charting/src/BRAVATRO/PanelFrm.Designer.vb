@@ -6607,12 +6607,12 @@ Partial Public NotInheritable Class PanelFrm
         '
         Me.SplitContainerTabs.Panel1.Controls.Add(Me.SplitContainerNC1)
         Me.SplitContainerTabs.Panel2.Controls.Add(Me.PanelCurved_HelpCenter)
+        Me.SplitContainerTabs.Location = New System.Drawing.Point(0, 0)
+        Me.SplitContainerTabs.Size = New System.Drawing.Size(1130, 780)
         Me.SplitContainerTabs.Dock = System.Windows.Forms.DockStyle.Fill
         Me.SplitContainerTabs.Orientation = System.Windows.Forms.Orientation.Vertical
         Me.SplitContainerTabs.SplitterDistance = 654
-        Me.SplitContainerTabs.Location = New System.Drawing.Point(0, 0)
         Me.SplitContainerTabs.Name = "SplitContainerTabs"
-        Me.SplitContainerTabs.Size = New System.Drawing.Size(200, 100)
         Me.SplitContainerTabs.TabIndex = 3
         '
         'SidePanel
@@ -6662,11 +6662,11 @@ Partial Public NotInheritable Class PanelFrm
         '
         Me.SplitContainerNC1.Panel1.Controls.Add(Me.CategoryTab)
         Me.SplitContainerNC1.Panel2.Controls.Add(Me.SplitContainer1)
+        Me.SplitContainerNC1.Location = New System.Drawing.Point(0, 0)
+        Me.SplitContainerNC1.Size = New System.Drawing.Size(654, 780)
         Me.SplitContainerNC1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.SplitContainerNC1.SplitterDistance = 304
-        Me.SplitContainerNC1.Location = New System.Drawing.Point(0, 0)
         Me.SplitContainerNC1.Name = "SplitContainerNC1"
-        Me.SplitContainerNC1.Size = New System.Drawing.Size(200, 100)
         Me.SplitContainerNC1.TabIndex = 0
         '
         'PanelCurved_HelpCenter
@@ -6685,11 +6685,11 @@ Partial Public NotInheritable Class PanelFrm
         Me.CategoryTab.Panel1.Controls.Add(Me.TabButtonBackPanel)
         Me.CategoryTab.Panel1.Controls.Add(Me.Panel_TabControlBack)
         Me.CategoryTab.Panel2.Controls.Add(Me.CategoryTitlePanel)
+        Me.CategoryTab.Location = New System.Drawing.Point(0, 0)
+        Me.CategoryTab.Size = New System.Drawing.Size(304, 780)
         Me.CategoryTab.Dock = System.Windows.Forms.DockStyle.Fill
         Me.CategoryTab.Orientation = System.Windows.Forms.Orientation.Horizontal
-        Me.CategoryTab.Location = New System.Drawing.Point(0, 0)
         Me.CategoryTab.Name = "CategoryTab"
-        Me.CategoryTab.Size = New System.Drawing.Size(200, 100)
         Me.CategoryTab.TabIndex = 0
         '
         'SplitContainer1
@@ -6706,11 +6706,11 @@ Partial Public NotInheritable Class PanelFrm
         Me.SplitContainer1.Panel2.Controls.Add(Me.c1ExcelBook1)
         Me.SplitContainer1.Panel2.Controls.Add(Me.C1TabControl)
         Me.SplitContainer1.Panel2.Controls.Add(Me.Panel_RunButton)
+        Me.SplitContainer1.Location = New System.Drawing.Point(0, 0)
+        Me.SplitContainer1.Size = New System.Drawing.Size(346, 780)
         Me.SplitContainer1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.SplitContainer1.Orientation = System.Windows.Forms.Orientation.Horizontal
-        Me.SplitContainer1.Location = New System.Drawing.Point(0, 0)
         Me.SplitContainer1.Name = "SplitContainer1"
-        Me.SplitContainer1.Size = New System.Drawing.Size(200, 100)
         Me.SplitContainer1.TabIndex = 0
         '
         'TabButtonBackPanel
