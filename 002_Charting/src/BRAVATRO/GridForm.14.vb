@@ -119,7 +119,7 @@ Namespace BRAVATRO
             ' This is set for every ErrType, including values that match no Case.
             _activeCellSynced = True
         End Sub
-        Private Sub ZoomInClicked(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles ZoomInButton.Click
+        Private Sub ZoomInClicked(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles ZoomInButton.MouseDown
             Dim MyTest As Integer
             IsZoomRepeating = True
             ZoomInButton().BackgroundImage = DpiScaler.ResizeImage(ImageResources.Zoom_Plus_Red, 1, True)
@@ -168,6 +168,10 @@ Namespace BRAVATRO
                 RepeatZoomIn()
             Loop
 
+        End Sub
+        ' Releasing a zoom button ends the repeat loop of ZoomInClicked or ZoomOutClicked.
+        Private Sub ZoomButtonReleased(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles ZoomInButton.MouseUp, ZoomOutButton.MouseUp
+            IsZoomRepeating = False
         End Sub
         Private Sub RepeatZoomIn()
             Dim ElseLimitMet As Boolean
@@ -219,7 +223,7 @@ Namespace BRAVATRO
                 End If
             Loop
         End Sub
-        Private Sub ZoomOutClicked(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles ZoomOutButton.Click
+        Private Sub ZoomOutClicked(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles ZoomOutButton.MouseDown
             Dim MyTest As Integer
             IsZoomRepeating = True
             ZoomOutButton().BackgroundImage = DpiScaler.ResizeImage(ImageResources.Zoom_Minus_Red, 1, True)
