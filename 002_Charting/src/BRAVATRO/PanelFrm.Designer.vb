@@ -35,7 +35,6 @@ Partial Public NotInheritable Class PanelFrm
         Me.Menu_Window = New System.Windows.Forms.ToolStripMenuItem()
         Me.Menu_Help = New System.Windows.Forms.ToolStripMenuItem()
         Me.Menu_UpdateNotes = New System.Windows.Forms.ToolStripMenuItem()
-        Me.MenuSpacer = New System.Windows.Forms.ToolStripSeparator()
         Me.Menu_File_New = New System.Windows.Forms.ToolStripMenuItem()
         Me.Menu_File_Open = New System.Windows.Forms.ToolStripMenuItem()
         Me.Menu_File_Close = New System.Windows.Forms.ToolStripMenuItem()
@@ -565,6 +564,7 @@ Partial Public NotInheritable Class PanelFrm
         Me.ToolStripMenuItem37 = New System.Windows.Forms.ToolStripSeparator()
         Me.P_070_MHTest_2 = New System.Windows.Forms.ToolStripMenuItem()
         Me.P_083_Probit_1 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.MenuSpacer = New System.Windows.Forms.ToolStripSeparator()
         Me.P_186_TolInt_3 = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripSeparator129 = New System.Windows.Forms.ToolStripSeparator()
         Me.P_139_SurvParmConvTool_2 = New System.Windows.Forms.ToolStripMenuItem()
@@ -1163,7 +1163,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'MenuPanel
         '
-        Me.MenuPanel.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_Panel_Calculate, Me.ToolStripMenuItem53, Me.ToolStripMenuItem57, Me.Menu_Run_Abort, Me.MnuCalculateTextOut})
+        Me.MenuPanel.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_Panel_Calculate, Me.ToolStripMenuItem53, Me.ToolStripMenuItem57, Me.Menu_Run_Abort, Me.MenuSpacer, Me.MnuCalculateTextOut})
         Me.MenuPanel.Name = "MenuPanel"
         Me.MenuPanel.Size = New System.Drawing.Size(82, 20)
         Me.MenuPanel.Text = "&MenuPanel"
@@ -1214,11 +1214,6 @@ Partial Public NotInheritable Class PanelFrm
         Me.Menu_UpdateNotes.Name = "Menu_UpdateNotes"
         Me.Menu_UpdateNotes.Size = New System.Drawing.Size(96, 20)
         Me.Menu_UpdateNotes.Text = "&UpdateNotes"
-        '
-        'MenuSpacer
-        '
-        Me.MenuSpacer.Name = "MenuSpacer"
-        Me.MenuSpacer.Size = New System.Drawing.Size(6, 20)
         '
         'Menu_File_New
         '
@@ -4320,6 +4315,11 @@ Partial Public NotInheritable Class PanelFrm
         Me.P_083_Probit_1.Size = New System.Drawing.Size(180, 22)
         Me.P_083_Probit_1.Text = "Probit"
         '
+        'MenuSpacer
+        '
+        Me.MenuSpacer.Name = "MenuSpacer"
+        Me.MenuSpacer.Size = New System.Drawing.Size(177, 6)
+        '
         'P_186_TolInt_3
         '
         Me.P_186_TolInt_3.Name = "P_186_TolInt_3"
@@ -6647,7 +6647,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'MenuBar
         '
-        Me.MenuBar.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_File, Me.Menu_Edit, Me.Menu_View, Me.MenuPanel, Me.Menu_Analysis, Me.Menu_Graphics, Me.Menu_Tools, Me.Menu_Tracing, Me.Menu_Window, Me.Menu_Help, Me.Menu_UpdateNotes, Me.MenuSpacer})
+        Me.MenuBar.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_File, Me.Menu_Edit, Me.Menu_View, Me.MenuPanel, Me.Menu_Analysis, Me.Menu_Graphics, Me.Menu_Tools, Me.Menu_Tracing, Me.Menu_Window, Me.Menu_Help, Me.Menu_UpdateNotes})
         Me.MenuBar.Location = New System.Drawing.Point(0, 0)
         Me.MenuBar.Name = "MenuBar"
         Me.MenuBar.Size = New System.Drawing.Size(1130, 24)
