@@ -195,7 +195,7 @@ Partial Public NotInheritable Class SpreadFindReplaceFrm
         Dim StrCellVal As String
         Dim MeetsCritaria As Integer
 
-        Dim CVal As Object = ExportHelpers.GetCellValue(GridForm.SpreadSheet, R, C)
+        Dim CVal As Object = ExportHelpers.GetCellValue(GridForm.DataSheet, R, C)
         Select Case VarType(CVal)
             Case VbVarType.vbInteger, VbVarType.vbLong, VbVarType.vbSingle, VbVarType.vbDouble, VbVarType.vbCurrency
                 ' A numeric value equal to -1.7E+308 is treated the same as an empty cell.
@@ -261,12 +261,12 @@ Partial Public NotInheritable Class SpreadFindReplaceFrm
     Private Sub FindIt(ByVal BMatch As Boolean, ByVal R As Integer, ByVal C As Integer)
         CheckCell(BMatch, R, C)
         If BMatch Then
-            Dim StrCellVal As String = CStr(ExportHelpers.GetCellValue(GridForm.SpreadSheet, R, C))
+            Dim StrCellVal As String = CStr(ExportHelpers.GetCellValue(GridForm.DataSheet, R, C))
             ' CompareMethod.Text replaces every occurrence without regard to case, whatever Match
             ' Case is set to.
             StrCellVal = Replace(StrCellVal, GridForm.Preferences.FindWhat, GridForm.Preferences.ReplaceWith, 1, -1, CompareMethod.Text)
             Dim act As New CellValueUndoAction(R, C, StrCellVal)
-            GridForm.Spread.UndoManager.PerformUndoAction(act)
+            GridForm.FpSpread1.UndoManager.PerformUndoAction(act)
             ' The next search starts from SARow and SACol as set in GetSCinfo, not from R and C.
             ' The BMatch passed in is overwritten by CheckCell.
             accs22ItemFound(BMatch, SARow, SACol, True)
@@ -288,7 +288,7 @@ Partial Public NotInheritable Class SpreadFindReplaceFrm
             ' All replacements go to the undo manager as one action, together with the selection
             ' range.
             Dim act As New SelectionUndoAction2(numcnt, CArray, SelRange)
-            GridForm.Spread.UndoManager.PerformUndoAction(act)
+            GridForm.FpSpread1.UndoManager.PerformUndoAction(act)
         ElseIf Not BCommaReplace Then
             StrMsg = "Find next, couldn't find """ _
             & FormatHelpers.StringReplaceComma(GridForm.Preferences.FindWhat, False) & """."
@@ -346,15 +346,15 @@ Partial Public NotInheritable Class SpreadFindReplaceFrm
                             SARow = J
                             SACol = I
                             ' SetActiveCell takes 0-based indexes, hence the -1.
-                            GridForm.SpreadSheet.SetActiveCell(J - 1, I - 1)
-                            GridForm.Spread.ShowActiveCell(FarPoint.Win.Spread.VerticalPosition.Nearest, FarPoint.Win.Spread.HorizontalPosition.Nearest)
+                            GridForm.DataSheet.SetActiveCell(J - 1, I - 1)
+                            GridForm.FpSpread1.ShowActiveCell(FarPoint.Win.Spread.VerticalPosition.Nearest, FarPoint.Win.Spread.HorizontalPosition.Nearest)
                             GridForm.UpdateStatusLabels()
                             PosFormToSpread()
-                            GridForm.SpreadSheet.ClearSelection()
+                            GridForm.DataSheet.ClearSelection()
                             ' Puts back the range captured in GetSCinfo so the next search covers
                             ' the same cells.
                             If SelRange IsNot Nothing Then
-                                GridForm.SpreadSheet.AddSelection(SelRange.Row, SelRange.Column, SelRange.RowCount, SelRange.ColumnCount)
+                                GridForm.DataSheet.AddSelection(SelRange.Row, SelRange.Column, SelRange.RowCount, SelRange.ColumnCount)
                             End If
                             Exit Sub
                         End If
@@ -403,7 +403,7 @@ Partial Public NotInheritable Class SpreadFindReplaceFrm
                     If BMatch Then
                         ' Matches in locked columns are not replaced; BEmpty reports that at least
                         ' one was skipped.
-                        If Not GridForm.SpreadSheet.Columns(J - 1).Locked Then
+                        If Not GridForm.DataSheet.Columns(J - 1).Locked Then
                             numcells += 1
                             ' cdata is filled from index 1 and index 0 stays unused, so its upper
                             ' bound equals numcells. numcells and BEmpty are only increased or set
@@ -412,7 +412,7 @@ Partial Public NotInheritable Class SpreadFindReplaceFrm
                             With cdata(numcells)
                                 .erow = I
                                 .ecol = J
-                                .orig = ExportHelpers.GetCellValue(GridForm.SpreadSheet, I, J)
+                                .orig = ExportHelpers.GetCellValue(GridForm.DataSheet, I, J)
                                 ' An empty Find What matches only empty cells, and Replace with an
                                 ' empty search string returns the text unchanged, so the whole
                                 ' cell takes Replace With.
@@ -434,10 +434,10 @@ Partial Public NotInheritable Class SpreadFindReplaceFrm
 
     Private Sub GetSCinfo()
         'Get selection info
-        With GridForm.SpreadSheet 'selected cell or range
+        With GridForm.DataSheet 'selected cell or range
             Dim Rows As Integer = .NonEmptyRowCount
             Dim Cols As Integer = .NonEmptyColumnCount
-            Dim Sel As FarPoint.Win.Spread.Model.CellRange = SpreadHelpers.CellRangeSelected(GridForm.SpreadSheet, 0)
+            Dim Sel As FarPoint.Win.Spread.Model.CellRange = SpreadHelpers.CellRangeSelected(GridForm.DataSheet, 0)
             If Sel Is Nothing Then
                 Sel = New FarPoint.Win.Spread.Model.CellRange(.ActiveRowIndex, .ActiveColumnIndex, 1, 1)
             End If
@@ -450,7 +450,7 @@ Partial Public NotInheritable Class SpreadFindReplaceFrm
                 'if not - expand range
                 With GridForm
                     'set to mix grd size selection range (no more than # rows and columns sheet)
-                    SpreadHelpers.NormalizeCellRange(.SpreadSheet, Sel, False)
+                    SpreadHelpers.NormalizeCellRange(.DataSheet, Sel, False)
                     ' For example, Row 40 with RowCount 20 and 50 used rows is cut to RowCount 10,
                     ' ending at row index 49.
                     If Sel.Row + Sel.RowCount > Rows Then
@@ -466,8 +466,8 @@ Partial Public NotInheritable Class SpreadFindReplaceFrm
             Erow = Sel.Row + Sel.RowCount
             Scol = Sel.Column + 1
             Ecol = Sel.Column + Sel.ColumnCount
-            SARow = GridForm.SpreadSheet.ActiveRowIndex + 1
-            SACol = GridForm.SpreadSheet.ActiveColumnIndex + 1
+            SARow = GridForm.DataSheet.ActiveRowIndex + 1
+            SACol = GridForm.DataSheet.ActiveColumnIndex + 1
             ' StartNewList is True when the combo text equals its first item, meaning the same
             ' term as last time. The search then starts one row below the active cell so a
             ' repeated Find Next moves on. A new term starts at the active cell itself.
@@ -482,10 +482,10 @@ Partial Public NotInheritable Class SpreadFindReplaceFrm
         Dim DX As Integer
         Dim DY As Integer
 
-        With GridForm.Spread
+        With GridForm.FpSpread1
             Dim CellR As Rectangle = _
             .GetCellRectangle(.GetActiveRowViewportIndex, .GetActiveColumnViewportIndex, _
-            GridForm.SpreadSheet.ActiveRowIndex, GridForm.SpreadSheet.ActiveColumnIndex)
+            GridForm.DataSheet.ActiveRowIndex, GridForm.DataSheet.ActiveColumnIndex)
             Dim CellScr As Rectangle = Me.Bounds
             ' The dialog moves only when a corner of the active cell lies inside it.
             If CellScr.Contains(.PointToScreen(CellR.Location)) _
@@ -545,7 +545,7 @@ Partial Public NotInheritable Class SpreadFindReplaceFrm
                 GetSCinfo()
                 ' Replace checks the active cell itself. When it does not match, the call only
                 ' moves to the next match and reports under the Find Next title.
-                FindIt(False, GridForm.SpreadSheet.ActiveRowIndex + 1, GridForm.SpreadSheet.ActiveColumnIndex + 1)
+                FindIt(False, GridForm.DataSheet.ActiveRowIndex + 1, GridForm.DataSheet.ActiveColumnIndex + 1)
             Case 2 'replace all
                 GetSCinfo()
                 ReplaceAll(False)

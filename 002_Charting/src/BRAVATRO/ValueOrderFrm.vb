@@ -216,12 +216,12 @@ Public NotInheritable Class ValueOrderFrm
             ' skipped.
             ReDim Preserve PropertiesLostBecauseOfWidth(TotalW)
             If Alphabet = True Then
-                TotalN = GridForm.CellArray.NonEmptyRowCount
+                TotalN = GridForm.DataSheet.NonEmptyRowCount
                 F = ExportHelpers.FindLastFilledRow(VarC, TotalN)
                 ReDim Variables((F))
 
                 For X = 1 To F
-                    Result = ExportHelpers.GetCellValue(GridForm.CellArray, X, VarC)
+                    Result = ExportHelpers.GetCellValue(GridForm.DataSheet, X, VarC)
                     If Result IsNot Nothing Then Variables(X) = Result
                 Next
 
@@ -318,7 +318,7 @@ Public NotInheritable Class ValueOrderFrm
 
         If Msg = True Then
             UndoStarted = New CellRangeUndoAction(ImportSettings.VariableField.Footer, VarC, NewVarInfo)
-            Dim UndoComplete As Boolean = GridForm.RENLEVOSpreadObj.UndoManager.PerformUndoAction(UndoStarted)
+            Dim UndoComplete As Boolean = GridForm.FpSpread1.UndoManager.PerformUndoAction(UndoStarted)
         End If
 
     End Sub

@@ -25,19 +25,19 @@ Partial Friend Module ExportHelpers
         Select Case DType
             Case ValueModule.DataKind.Ascending2
                 MCellType = New ValueModule.ComboCellType(FormatD, C)
-                FlexFormat.GrdFrmSpread().Columns(C - 1).CellType = MCellType
-                FlexFormat.GrdFrmSpread().Columns(C - 1).Editor = FlexFormat.ColumnEditor
+                FlexFormat.DataSheet.Columns(C - 1).CellType = MCellType
+                FlexFormat.DataSheet.Columns(C - 1).Editor = FlexFormat.ColumnEditor
 
             Case ValueModule.DataKind.Text2
                 DateCellType = New ImportSettings.ImportState(C)
-                FlexFormat.GrdFrmSpread().Columns(C - 1).CellType = DateCellType
-                FlexFormat.GrdFrmSpread().Columns(C - 1).Editor = FlexFormat.ExportOptions
+                FlexFormat.DataSheet.Columns(C - 1).CellType = DateCellType
+                FlexFormat.DataSheet.Columns(C - 1).Editor = FlexFormat.ExportOptions
                 Exit Select
 
             Case ValueModule.DataKind.Date2
                 CheckType = New ImportSettings.CheckCellType(FormatD, C)
-                FlexFormat.GrdFrmSpread().Columns(C - 1).CellType = CheckType
-                FlexFormat.GrdFrmSpread().Columns(C - 1).Editor = FlexFormat.RowFilterState
+                FlexFormat.DataSheet.Columns(C - 1).CellType = CheckType
+                FlexFormat.DataSheet.Columns(C - 1).Editor = FlexFormat.RowFilterState
 
         End Select
         ' This only drops the local reference; the form itself stays open.
@@ -57,10 +57,10 @@ Partial Friend Module ExportHelpers
             foundRow = 0
         Else
             For row As Integer = lastRow To 1 Step -1
-                If GetCellValue(Charting.AppContext.ActiveForm.ActiveForm().GrdFrmSpread(), row, col) IsNot Nothing Then
+                If GetCellValue(Charting.AppContext.ActiveForm.ActiveForm().DataSheet, row, col) IsNot Nothing Then
                     ' GetTypeCode yields 0 (Empty) only for Nothing, so in effect any non-Nothing
                     ' value, DBNull included, counts as filled.
-                    cellType = CInt(System.Type.GetTypeCode(GetCellValue(Charting.AppContext.ActiveForm.ActiveForm().GrdFrmSpread(), row, col).GetType()))
+                    cellType = CInt(System.Type.GetTypeCode(GetCellValue(Charting.AppContext.ActiveForm.ActiveForm().DataSheet, row, col).GetType()))
                 Else
                     cellType = 0
                 End If
@@ -204,7 +204,7 @@ Partial Friend Module ExportHelpers
 
             ' The main data grid takes its display format from the variable info. Other sheets
             ' choose between two fixed formats from the column Tag.
-            If fpSheet Is Charting.AppContext.ActiveForm.ActiveForm().GrdFrmSpread() Then
+            If fpSheet Is Charting.AppContext.ActiveForm.ActiveForm().DataSheet Then
 
                 ReadVarInfoField(ImportSettings.VariableField.All, col, cellVarInfo)
                 CellType = cellVarInfo.Format
@@ -527,7 +527,7 @@ Partial Friend Module ExportHelpers
                 GetActiveIndex = Charting.AppContext.ActiveForm.ActiveForm().GetOutputSheet().ActiveRowIndex + 1
             End If
         Else
-            GetActiveIndex = Charting.AppContext.ActiveForm.ActiveForm().GrdFrmSpread().ActiveColumnIndex + 1
+            GetActiveIndex = Charting.AppContext.ActiveForm.ActiveForm().DataSheet.ActiveColumnIndex + 1
         End If
 
     End Function
@@ -547,7 +547,7 @@ Partial Friend Module ExportHelpers
         If Charting.AppContext.ActiveForm.ActiveForm().TransformTable.UnProtectedColCount > 0 Then
             Dim col As Integer
             For col = 1 To c
-                If Not (Charting.AppContext.ActiveForm.ActiveForm().GrdFrmSpread().Columns(col - 1).Locked) Then
+                If Not (Charting.AppContext.ActiveForm.ActiveForm().DataSheet.Columns(col - 1).Locked) Then
                     maxNumbChar = FindLastFilledRow(col, maxNonNumbChar)
                     If maxNumbChar > GetMaxUnlockedColumnExtent Then
                         GetMaxUnlockedColumnExtent = maxNumbChar
