@@ -214,6 +214,23 @@ namespace Extreme.Mathematics
             get { return new ColumnCollection(this); }
         }
 
+        /// <summary>
+        /// The elements that may be nonzero, with their positions, column by column.
+        /// </summary>
+        public virtual IEnumerable<RowColumnValueTriplet> NonzeroComponents
+        {
+            get
+            {
+                for (int j = 0; j < columnCount; j++)
+                    for (int i = 0; i < rowCount; i++)
+                    {
+                        double value = GetValue(i, j);
+                        if (value != 0.0)
+                            yield return new RowColumnValueTriplet(i, j, value);
+                    }
+            }
+        }
+
         public virtual bool IsElementWritable(int row, int column)
         {
             return !attributes.IsReadOnly;
@@ -312,6 +329,11 @@ namespace Extreme.Mathematics
         /// <paramref name="startColumn"/> to <paramref name="endColumn"/> (inclusive); the base
         /// implementation copies them.
         /// </summary>
+        public Vector GetRow(int row, int startColumn, int endColumn, int columnStride)
+        {
+            return GetRow(row, startColumn, endColumn, columnStride, Intent.Writable);
+        }
+
         public virtual Vector GetRow(int row, int startColumn, int endColumn, int columnStride, Intent intent)
         {
             if (row < 0 || row >= rowCount)
@@ -330,6 +352,11 @@ namespace Extreme.Mathematics
         public Vector GetColumn(int column, int startRow, int endRow)
         {
             return GetColumn(column, startRow, endRow, 1, Intent.Writable);
+        }
+
+        public Vector GetColumn(int column, int startRow, int endRow, int rowStride)
+        {
+            return GetColumn(column, startRow, endRow, rowStride, Intent.Writable);
         }
 
         public virtual Vector GetColumn(int column, int startRow, int endRow, int rowStride, Intent intent)

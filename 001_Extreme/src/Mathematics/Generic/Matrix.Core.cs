@@ -1270,6 +1270,22 @@ namespace Extreme.Mathematics.Generic
         }
 
         /// <summary>
+        /// result(i, j) = function(first(i, j), exponents(i, j)), for integer exponents.
+        /// </summary>
+        internal static Matrix<T> MapInto(Func<T, int, T> function, Matrix<T> first, Matrix<int> exponents, Matrix<T> result)
+        {
+            first.YF("first", exponents, "exponents");
+            if (ReferenceEquals(result, null))
+                result = Create(first.RowCount, first.ColumnCount);
+            else
+                first.YF("first", result, "result");
+            for (int j = 0; j < first.ColumnCount; j++)
+                for (int i = 0; i < first.RowCount; i++)
+                    result.SetValue(function(first.GetValue(i, j), exponents.GetValue(i, j)), i, j);
+            return result;
+        }
+
+        /// <summary>
         /// Checks the result of an operation whose shape is that of <paramref name="matrix"/>,
         /// and returns the labels that the result takes over from it.
         /// </summary>

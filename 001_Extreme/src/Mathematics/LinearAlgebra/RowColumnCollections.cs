@@ -102,4 +102,23 @@ namespace Extreme.Mathematics.LinearAlgebra
             return GetEnumerator();
         }
     }
+
+    /// <summary>
+    /// An element of a real matrix that may be nonzero, with its position.
+    /// </summary>
+    public struct RowColumnValueTriplet
+    {
+        public readonly int Row;
+
+        public readonly int Column;
+
+        public readonly double Value;
+
+        public RowColumnValueTriplet(int row, int column, double value)
+        {
+            Row = row;
+            Column = column;
+            Value = value;
+        }
+    }
 }

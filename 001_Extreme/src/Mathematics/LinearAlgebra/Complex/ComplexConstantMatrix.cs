@@ -42,7 +42,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
 			DoubleComplex alpha, ComplexVector vector, TransposeOperation trans,
 			DoubleComplex beta, ComplexDenseVector resultVector)
 		{
-			Exceptions.CheckVectorMultiplicationParameters(this, vector, trans, resultVector);
+			CheckProductDimensions(vector, trans, resultVector);
 
 			// BLAS-style update: result = beta*result + alpha*op(A)*x. When beta is 0 the result
 			// is cleared rather than scaled, so values in it are not carried into the output.
@@ -70,7 +70,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
 				throw new ArgumentNullException("rightHandSide");
 
 			if (this.rowCount != this.columnCount)
-				throw Exceptions.MatrixNotSquare();
+				throw new MatrixNotSquareException();
 
 			if (this.rowCount != rightHandSide.length)
 				throw new DimensionMismatchException(DimensionType.Length,
@@ -98,10 +98,10 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
 				throw new ArgumentNullException("rightHandSide");
 
 			if (this.rowCount != this.columnCount)
-				throw Exceptions.MatrixNotSquare();
+				throw new MatrixNotSquareException();
 
 			if (this.rowCount != rightHandSide.rowCount)
-				throw Exceptions.MatrixDimensionMismatch("rightHandSide");
+				throw ThrowHelper.RowCountMismatch("rightHandSide");
 
 			if (this.IsSingular())
 				throw new MatrixSingularException();
@@ -131,7 +131,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
 		public override DoubleComplex GetDeterminant()
 		{
 			if (this.rowCount != this.columnCount)
-				throw Exceptions.MatrixNotSquare();
+				throw new MatrixNotSquareException();
 
 			// A constant matrix larger than 1x1 has identical rows, so its determinant is zero.
 			if (this.rowCount == 1)
@@ -168,7 +168,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
 		public override ComplexMatrix GetInverse(bool overwrite)
 		{
 			if (this.rowCount != this.columnCount)
-				throw Exceptions.MatrixNotSquare();
+				throw new MatrixNotSquareException();
 
 			if (this.rowCount > 1 || this.value == 0)
 				throw new MatrixSingularException();

@@ -23,6 +23,15 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
         }
 
         /// <summary>
+        /// A matrix of zeros; the elements are kept column after column whatever the order asked
+        /// for.
+        /// </summary>
+        public ComplexDenseMatrix(int rowCount, int columnCount, MatrixElementOrder elementOrder)
+            : this(rowCount, columnCount)
+        {
+        }
+
+        /// <summary>
         /// A matrix whose elements are the array in the given order; a column-major array becomes
         /// the storage itself, a row-major one is copied.
         /// </summary>

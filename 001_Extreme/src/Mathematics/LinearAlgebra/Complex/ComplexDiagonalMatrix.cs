@@ -77,7 +77,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex {
   /// <param name="values">An array containing the values for the diagonal of the 
   /// matrix to be created.</param>
   public ComplexDiagonalMatrix(ComplexVector values)
-   : base(Vector.GetLength(values), Vector.GetLength(values)) {
+   : base(ComplexVector.GetLength(values), ComplexVector.GetLength(values)) {
    if (Object.ReferenceEquals(values, null))
     throw new ArgumentNullException("values");
 
@@ -211,7 +211,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex {
 
   public override ComplexDenseVector AddProductToVector(DoubleComplex alpha, ComplexVector vector, TransposeOperation trans,
    DoubleComplex beta, ComplexDenseVector resultVector) {
-   BL.Algorithms.LinearOperator.CheckMultiplicationPredconditions(this, vector, trans, resultVector);
+   CheckProductDimensions(vector, trans, resultVector);
 
    // Beta is applied first so that the result is beta*y before alpha*A*x is added; beta == 0
    // clears the vector instead of scaling, so values such as NaN already in it do not carry
@@ -261,7 +261,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex {
     throw new ArgumentNullException("matrix");
 
    // Check for correctness of dimensions and operation:
-   BL.Algorithms.LinearOperator.CheckMultiplicationPredconditions(matrix, TransposeOperation.None, diagonalMatrix,
+   CheckProductDimensions(matrix, TransposeOperation.None, diagonalMatrix,
     TransposeOperation.None);
 
    ComplexMatrix resultMatrix = matrix.Clone();
@@ -369,7 +369,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex {
    if (RowCount != ColumnCount)
     throw new MatrixNotSquareException();
    if (RowCount != rightHandSide.RowCount)
-    throw Exceptions.DimensionMismatch("rightHandSide");
+    throw ThrowHelper.RowCountMismatch("rightHandSide");
    if (IsSingular())
     throw new MatrixSingularException();
 
@@ -602,7 +602,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex {
     throw new ArgumentNullException("matrix");
 
    // Check for correctness of dimensions and operation:
-   BL.Algorithms.LinearOperator.CheckMultiplicationPredconditions(this, transposeA, matrix, transposeB);
+   CheckProductDimensions(this, transposeA, matrix, transposeB);
 
    // Take clone over, since we may modify it:
    matrix = matrix.Clone();

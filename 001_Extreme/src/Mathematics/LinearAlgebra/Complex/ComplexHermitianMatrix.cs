@@ -737,7 +737,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
             if (factor == 0) return this;
 
             if (matrix.RowCount != RowCount)
-                throw Errors.DimensionMismatchBMatrixColumnsEqualsRows("matrix");
+                throw ThrowHelper.RowCountMismatch("matrix");
 
             var dmatrix = matrix as ComplexDenseMatrix;
             if (null == dmatrix || dmatrix.ElementOrder == MatrixElementOrder.RowMajor) dmatrix = matrix.ToDenseMatrix();
@@ -778,7 +778,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
             if (factor == 0) return this;
 
             if (matrix.RowCount != RowCount)
-                throw Errors.DimensionMismatchBMatrixColumnsEqualsRows("matrix");
+                throw ThrowHelper.RowCountMismatch("matrix");
 
             var dmatrix = matrix as ComplexDenseMatrix;
             if (null == dmatrix || dmatrix.ElementOrder == MatrixElementOrder.RowMajor) dmatrix = matrix.ToDenseMatrix();
@@ -853,7 +853,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
                 else
                 {
                     if (ColumnCount != matrix.ColumnCount)
-                        throw Errors.DimensionMismatchBMatrixRowsEqualsColumns("matrix");
+                        throw ThrowHelper.ColumnCountMismatch("matrix");
                     numColumnsRes = matrix.RowCount;
                 }
             }
@@ -870,7 +870,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
                 else
                 {
                     if (matrix.RowCount != RowCount)
-                        throw Errors.DimensionMismatchBMatrixColumnsEqualsRows("matrix");
+                        throw ThrowHelper.RowCountMismatch("matrix");
 
                     numRowsRes = matrix.ColumnCount;
                 }

@@ -634,7 +634,10 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
             return result;
         }
 
-        private void CheckProductDimensions(ComplexVector vector, TransposeOperation transpose, ComplexDenseVector result)
+        /// <summary>
+        /// Checks the operands of result = op(this) * vector.
+        /// </summary>
+        protected internal void CheckProductDimensions(ComplexVector vector, TransposeOperation transpose, ComplexDenseVector result)
         {
             ArgumentCheck.NotNull(vector, "vector");
             bool transposed = transpose.IsTransposed();
@@ -644,6 +647,74 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
             if (!ReferenceEquals(result, null) && result.Length != (transposed ? columnCount : rowCount))
                 throw new DimensionMismatchException(DimensionType.Length, "result",
                     transposed ? DimensionType.Column : DimensionType.Row);
+        }
+
+        /// <summary>
+        /// Checks that op(left) * op(right) is defined: op(left) has as many columns as op(right)
+        /// has rows.
+        /// </summary>
+        protected internal static void CheckProductDimensions(ComplexMatrix left, TransposeOperation leftOperation, ComplexMatrix right, TransposeOperation rightOperation)
+        {
+            ArgumentCheck.NotNull(left, "left");
+            ArgumentCheck.NotNull(right, "right");
+            int inner = leftOperation.IsTransposed() ? left.RowCount : left.ColumnCount;
+            if (inner != (rightOperation.IsTransposed() ? right.ColumnCount : right.RowCount))
+                throw new DimensionMismatchException(
+                    leftOperation.IsTransposed() ? DimensionType.Row : DimensionType.Column, "left",
+                    rightOperation.IsTransposed() ? DimensionType.Column : DimensionType.Row, "right");
+        }
+
+        /// <summary>
+        /// Multiplies row i by factors[i], in place.
+        /// </summary>
+        public ComplexMatrix ScaleRows(ComplexVector factors)
+        {
+            if (ReferenceEquals(factors, null))
+                throw new ArgumentNullException("factors");
+            if (factors.Length != rowCount)
+                throw new DimensionMismatchException(DimensionType.Length, "factors", DimensionType.Row);
+            for (int j = 0; j < columnCount; j++)
+                for (int i = 0; i < rowCount; i++)
+                    SetValue(factors.GetValue(i) * GetValue(i, j), i, j);
+            return this;
+        }
+
+        /// <summary>
+        /// Multiplies column j by factors[j], in place.
+        /// </summary>
+        public ComplexMatrix ScaleColumns(ComplexVector factors)
+        {
+            if (ReferenceEquals(factors, null))
+                throw new ArgumentNullException("factors");
+            if (factors.Length != columnCount)
+                throw new DimensionMismatchException(DimensionType.Length, "factors", DimensionType.Column);
+            for (int j = 0; j < columnCount; j++)
+                for (int i = 0; i < rowCount; i++)
+                    SetValue(factors.GetValue(j) * GetValue(i, j), i, j);
+            return this;
+        }
+
+        /// <summary>
+        /// Divides row i by factors[i], in place.
+        /// </summary>
+        public ComplexMatrix UnscaleRows(ComplexVector factors)
+        {
+            if (ReferenceEquals(factors, null))
+                throw new ArgumentNullException("factors");
+            if (factors.Length != rowCount)
+                throw new DimensionMismatchException(DimensionType.Length, "factors", DimensionType.Row);
+            for (int j = 0; j < columnCount; j++)
+                for (int i = 0; i < rowCount; i++)
+                    SetValue(GetValue(i, j) / factors.GetValue(i), i, j);
+            return this;
+        }
+
+        /// <summary>
+        /// A copy that shares the storage of this matrix.
+        /// </summary>
+        internal ComplexMatrix ShallowCopy()
+        {
+            return (ComplexMatrix)MemberwiseClone();
         }
 
         #endregion

@@ -93,6 +93,15 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
             return product;
         }
 
+        /// <summary>
+        /// The length of a vector that may be <c>null</c>, for constructors that check the vector
+        /// in their body.
+        /// </summary>
+        internal static int GetLength(ComplexVector vector)
+        {
+            return ReferenceEquals(vector, null) ? 0 : vector.length;
+        }
+
         #endregion
 
         #region Size and element access
@@ -343,6 +352,38 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
         }
 
         /// <summary>
+        /// Adds <paramref name="value"/> to each element.
+        /// </summary>
+        public ComplexVector Add(DoubleComplex value)
+        {
+            for (int i = 0; i < length; i++)
+                SetValue(GetValue(i) + value, i);
+            return this;
+        }
+
+        /// <summary>
+        /// Divides each element by the corresponding element of <paramref name="vector"/>.
+        /// </summary>
+        public ComplexVector ElementwiseDivideInPlace(ComplexVector vector)
+        {
+            if (ReferenceEquals(vector, null))
+                throw new ArgumentNullException("vector");
+            if (vector.Length != length)
+                ThrowHelper.ThrowDimensionMismatch("vector");
+            for (int i = 0; i < length; i++)
+                SetValue(GetValue(i) / vector.GetValue(i), i);
+            return this;
+        }
+
+        /// <summary>
+        /// A new vector with the conjugates of the elements.
+        /// </summary>
+        public ComplexVector Conjugate()
+        {
+            return Clone(CloningMethod.AllElementsWritable).ToConjugate();
+        }
+
+        /// <summary>
         /// Replaces each element with its conjugate.
         /// </summary>
         public virtual ComplexVector ToConjugate()
@@ -374,6 +415,14 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
             for (int i = 0; i < length; i++)
                 sum = sum + GetValue(i);
             return sum;
+        }
+
+        /// <summary>
+        /// The product of the elements.
+        /// </summary>
+        public DoubleComplex GetProduct()
+        {
+            return Product(this);
         }
 
         /// <summary>

@@ -57,10 +57,10 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
 			if (!object.ReferenceEquals(imaginaryPart, null))
 			{
 				if (realPart.RowCount != imaginaryPart.RowCount)
-					throw Exceptions.MatrixDimensionMismatch(
+					throw ThrowHelper.RowCountMismatch(
 						"realPart", "imaginaryPart");
 				if (realPart.ColumnCount != imaginaryPart.ColumnCount)
-					throw Exceptions.MatrixDimensionMismatch(
+					throw ThrowHelper.ColumnCountMismatch(
 						"realPart", "imaginaryPart");
 			}
 
