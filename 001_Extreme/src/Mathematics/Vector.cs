@@ -17,7 +17,7 @@ namespace Extreme.Mathematics
     /// something faster.
     /// </remarks>
     [Serializable]
-    public abstract partial class Vector : IEnumerable<double>, IPermutable, IEquatable<Vector>, IFormattable
+    public abstract partial class Vector : IList<double>, IPermutable, IEquatable<Vector>, IFormattable
     {
         protected internal int length;
         private ArrayAttributes attributes = ArrayAttributes.Default;
@@ -533,6 +533,63 @@ namespace Extreme.Mathematics
         {
             return GetEnumerator();
         }
+
+        #region IList<double>
+
+        /// <summary>The number of elements: the same as <see cref="Length"/>.</summary>
+        public int Count
+        {
+            get { return length; }
+        }
+
+        bool ICollection<double>.IsReadOnly
+        {
+            get { return attributes.IsReadOnly; }
+        }
+
+        /// <summary>
+        /// The index of the first element equal to <paramref name="item"/>, or -1.
+        /// </summary>
+        public int IndexOf(double item)
+        {
+            for (int i = 0; i < length; i++)
+                if (GetValue(i) == item)
+                    return i;
+            return -1;
+        }
+
+        public bool Contains(double item)
+        {
+            return IndexOf(item) >= 0;
+        }
+
+        // A vector has a fixed length: elements can be changed but not added or removed.
+        void ICollection<double>.Add(double item)
+        {
+            throw new NotSupportedException();
+        }
+
+        void ICollection<double>.Clear()
+        {
+            throw new NotSupportedException();
+        }
+
+        bool ICollection<double>.Remove(double item)
+        {
+            throw new NotSupportedException();
+        }
+
+        void IList<double>.Insert(int index, double item)
+        {
+            throw new NotSupportedException();
+        }
+
+        void IList<double>.RemoveAt(int index)
+        {
+            throw new NotSupportedException();
+        }
+
+        #endregion
 
         #endregion
 
