@@ -421,7 +421,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (result.Index == null) {
                 var matrix = left as Matrix<T>;
                 if (matrix != null) {
-                    result.vx = result.vx.DB(transpose.IsTransposed() ?
+                    result.Index = (transpose.IsTransposed() ?
                         matrix.ColumnIndex : matrix.RowIndex);
                 }
             }

@@ -1231,7 +1231,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             }
             else
             {
-                result = PrepareResult(result, rowCount, columnCount);
+                result = CreateDenseProductMatrix(result, rowCount, columnCount);
                 var denseResult = result.AsDenseMatrix();
 
                 if (side == MatrixOperationSide.Right)
@@ -2019,7 +2019,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             }
 
             // Row and column metadata indexes are swapped to match the new orientation.
-            return TM.WithMetadata(metaData.WithIndexes(ColumnIndex, RowIndex));
+            return TM.FinishResult(metaData.WithIndexes(ColumnIndex, RowIndex));
         }
         #endregion // Transposition
 
