@@ -43,6 +43,20 @@ namespace Extreme.Tests
         }
 
         [Fact]
+        public void AttributesGiveBackTheirStructureAndFollowATranspose()
+        {
+            var upper = ArrayAttributes.FromStructure(MatrixStructure.UpperTriangular);
+            Assert.Equal(MatrixStructure.UpperTriangular, upper.Structure);
+            Assert.Equal(MatrixTriangle.Upper, upper.Triangle);
+            // Transposing turns the upper triangle into the lower one; conjugating alone does not.
+            Assert.Equal(MatrixStructure.LowerTriangular, upper.Transpose(TransposeOperation.ConjugateTranspose).Structure);
+            Assert.Equal(MatrixStructure.UpperTriangular, upper.Transpose(TransposeOperation.Conjugate).Structure);
+            Assert.Equal(MatrixStructure.Symmetric, ArrayAttributes.FromStructure(MatrixStructure.Symmetric).Structure);
+            Assert.Equal(MatrixStructure.General, ArrayAttributes.Full.Structure);
+            Assert.Equal(TransposeOperation.Conjugate, TransposeOperation.ConjugateTranspose.Opposite());
+        }
+
+        [Fact]
         public void PivotsGiveThePermutationOfTheirInterchanges()
         {
             // LAPACK pivots (one-based) 3, 3, 3: interchange rows 0 and 2, then rows 1 and 2.
