@@ -6,6 +6,7 @@ namespace Extreme
 
 	using Extreme.Collections;
 	using Extreme.Mathematics;
+	using static Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack;
 
 	internal partial class RQ
 	{
@@ -22,7 +23,7 @@ namespace Extreme
 			var leadingDimension = matrix.LeadingDimension;
 
 			if (ahf == null)
-				ahf = VB;
+				ahf = Cabs1;
 			var absoluteValue = ahf;
 			var upper = triangle == MatrixTriangle.Upper;
 			var oneNorm = norm == MatrixNorm.OneNorm || norm == MatrixNorm.OneNorm;
@@ -63,15 +64,15 @@ namespace Extreme
 				// This is a reverse-communication estimator of the norm of the inverse. Each
 				// return asks for a solve with A or A^H on work, and kase = 0 means the estimate
 				// is final.
-				O(size, work.From(size), work, ref inverseNorm, ref kase, savedState);
+				ZLACN2(size, work.From(size), work, ref inverseNorm, ref kase, savedState);
 				if (kase == 0)
 					break;
 				// For the 1-norm the estimator first asks for a solve with A (kase 1). For the
 				// infinity norm, kase 2 plays the same role.
 				if (kase == normalKase)
-					O(triangle, TransposeOperation.None, diagonal, normIn, size, matrix, work, out scale, realWork, out info);
+					ZLATRS(triangle, TransposeOperation.None, diagonal, normIn, size, matrix, work, out scale, realWork, out info);
 				else
-					O(triangle, TransposeOperation.ConjugateTranspose, diagonal, normIn, size, matrix, work, out scale, realWork, out info);
+					ZLATRS(triangle, TransposeOperation.ConjugateTranspose, diagonal, normIn, size, matrix, work, out scale, realWork, out info);
 				normIn = MatrixNorm.OneNorm;
 				if (scale != 1.0)
 				{
@@ -81,7 +82,7 @@ namespace Extreme
 					// reciprocalCondition still 0. A zero scale is treated the same way.
 					if (scale < maxElement * smallNumber || scale == 0.0)
 						return;
-					O(size, scale, work);
+					ZDRSCL(size, scale, work);
 				}
 			}
 			if (inverseNorm != 0.0)
@@ -144,7 +145,7 @@ namespace Extreme
 			var leadingDimension = matrix.LeadingDimension;
 
 			if (ahg == null)
-				ahg = WB;
+				ahg = Cabs1;
 			var absoluteValue = ahg;
 			var upper = triangle == MatrixTriangle.Upper;
 			var oneNorm = norm == MatrixNorm.OneNorm || norm == MatrixNorm.OneNorm;
@@ -182,7 +183,7 @@ namespace Extreme
 			{
 				// This follows the same reverse-communication scheme as the dense estimator, with
 				// banded solves.
-				O(size, work.From(size), work, ref inverseNorm, ref kase, savedState);
+				ZLACN2(size, work.From(size), work, ref inverseNorm, ref kase, savedState);
 				if (kase == 0)
 					break;
 				if (kase == normalKase)
@@ -196,7 +197,7 @@ namespace Extreme
 					var maxElement = absoluteValue(work[index]);
 					if (scale < maxElement * smallNumber || scale == 0.0)
 						return;
-					O(size, scale, work);
+					ZDRSCL(size, scale, work);
 				}
 			}
 			if (inverseNorm != 0.0)
@@ -329,7 +330,7 @@ namespace Extreme
 				// entry. It is overwritten for the apply and restored right after, so the caller's
 				// factor comes back intact.
 				matrix[index, index] = DoubleComplex.One;
-				O(side, rowCount, columnCount, matrix.ColumnFrom(index, index), factor, target.From(rowOffset, columnOffset), work);
+				ZLARF(side, rowCount, columnCount, matrix.ColumnFrom(index, index), factor, target.From(rowOffset, columnOffset), work);
 				matrix[index, index] = diagonalElement;
 			}
 		}
@@ -596,7 +597,7 @@ namespace Extreme
 					matrix[index, index] = DoubleComplex.One;
 					// The unit leading element is written into the diagonal before the apply. That
 					// slot is then overwritten at the end of the step.
-					O(MatrixOperationSide.Left, rows - index, columns - index - 1, matrix.ColumnFrom(index, index), tau[index], matrix.From(index, index + 1), work);
+					ZLARF(MatrixOperationSide.Left, rows - index, columns - index - 1, matrix.ColumnFrom(index, index), tau[index], matrix.From(index, index + 1), work);
 				}
 				if (index + 1 < rows)
 					CoreLinearAlgebra.MultiplyInPlace(rows - index - 1, -tau[index], matrix.ColumnFrom(index + 1, index));
