@@ -201,6 +201,15 @@ Partial Public NotInheritable Class GridForm
         ToolTipHelper.SetToolTip(ToolTip1, Button_PanelToggle, If(expanded, StringTable2.GetText(267680), StringTable2.GetText(267645)))
     End Sub
 
+    ' The two view settings that HandleFormLoad restores and ConfirmClose saves under the same keys.
+    Private Sub SetShowPrefixCharacters(ByVal Show As Boolean)
+        ShowStatusBar = Show
+    End Sub
+
+    Private Sub SetLocalize(ByVal Value As Boolean)
+        ShowRuler = Value
+    End Sub
+
     ''' <summary>
     ''' ECRHR2, the ECHR_ renderers, ColumnEditor and RowFilterState must be assigned before this
     ''' runs. A Nothing field throws on its first member assignment.
