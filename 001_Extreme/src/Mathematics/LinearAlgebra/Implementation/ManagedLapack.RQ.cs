@@ -1056,9 +1056,9 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                 if (left) {
                     // lastc narrows C to the part that can change. work must hold at least lastc
                     // entries.
-                    lastc = BO<DoubleComplex>.V(lastv, n, c);
+                    lastc = ILAZLC(lastv, n, c);
                 } else {
-                    lastc = BO<DoubleComplex>.O(m, lastv, c);
+                    lastc = ILAZLR(m, lastv, c);
                 }
             }
             if (left) {
