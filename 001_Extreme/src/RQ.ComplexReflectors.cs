@@ -83,9 +83,10 @@ namespace Extreme
 
         /// <summary>
         /// ZLARFB: applies the block reflector H = I - V T V^H or its conjugate transpose (trans)
-        /// from the left or the right (side) to the m by n matrix c, for reflectors stored
-        /// forward (direct 'F') by columns (storev 'C') or by rows ('R'). work holds at least n
-        /// (left) or m (right) rows of k columns.
+        /// from the left or the right (side) to the m by n matrix c, for reflectors applied
+        /// forward (direct 'F', T upper triangular) or backward ('B', T lower triangular) and
+        /// stored by columns (storev 'C') or by rows ('R'). work holds at least n (left) or m
+        /// (right) rows of k columns.
         /// </summary>
         public static void O(MatrixOperationSide side, TransposeOperation trans, char direct, char storev, int m, int n, int k, Array2D<DoubleComplex> v, Array2D<DoubleComplex> t, Array2D<DoubleComplex> c, Array2D<DoubleComplex> work)
         {
@@ -93,68 +94,60 @@ namespace Extreme
             LinearAlgebraOperations<double, DoubleComplex> ops = Extreme.Mathematics.CoreImplementations.LinearAlgebra;
             TransposeOperation transt = trans == TransposeOperation.None ? TransposeOperation.ConjugateTranspose : TransposeOperation.None;
             bool columnwise = storev == 'C';
+            bool forward = direct == 'F';
+            bool left = side == MatrixOperationSide.Left;
             DoubleComplex one = DoubleComplex.One;
-            // V1 is the leading k by k block of v: unit lower triangular when stored by columns,
-            // unit upper triangular when stored by rows.
-            MatrixTriangle v1Triangle = columnwise ? MatrixTriangle.Lower : MatrixTriangle.Upper;
-            TransposeOperation v1Op = columnwise ? TransposeOperation.None : TransposeOperation.ConjugateTranspose;
-            TransposeOperation v1OpH = columnwise ? TransposeOperation.ConjugateTranspose : TransposeOperation.None;
-            if (side == MatrixOperationSide.Left)
+            // order is the order of H; the k rows (left) or columns (right) of c that meet the
+            // unit triangular block V2 of v come first when forward and last when backward.
+            int order = left ? m : n;
+            int rest = order - k;
+            int blockStart = forward ? 0 : rest;
+            int restStart = forward ? k : 0;
+            int width = left ? n : m;
+            // V2 is unit lower triangular (columns, forward; rows, backward) or unit upper
+            // triangular (columns, backward; rows, forward).
+            MatrixTriangle v2Triangle = columnwise == forward ? MatrixTriangle.Lower : MatrixTriangle.Upper;
+            Array2D<DoubleComplex> v2 = columnwise ? v.From(blockStart, 0) : v.From(0, blockStart);
+            Array2D<DoubleComplex> v1 = columnwise ? v.From(restStart, 0) : v.From(0, restStart);
+            TransposeOperation vOp = columnwise ? TransposeOperation.None : TransposeOperation.ConjugateTranspose;
+            TransposeOperation vOpH = columnwise ? TransposeOperation.ConjugateTranspose : TransposeOperation.None;
+            MatrixTriangle tTriangle = forward ? MatrixTriangle.Upper : MatrixTriangle.Lower;
+            if (left)
             {
-                // W := C^H * V (n by k), starting from the conjugated first k rows of c.
+                // W := C^H * V (n by k).
                 for (int j = 0; j < k; j++)
                 {
-                    ops.Copy(n, c.Row(j), work.Column(j));
+                    ops.Copy(n, c.Row(blockStart + j), work.Column(j));
                     ZLACGV(n, work.Column(j));
                 }
-                ops.TriangularMultiplyInPlace(MatrixOperationSide.Right, v1Triangle, v1Op, MatrixDiagonal.UnitDiagonal, n, k, one, v, work);
-                if (m > k)
-                {
-                    if (columnwise)
-                        ops.MultiplyAndAddInPlace(TransposeOperation.ConjugateTranspose, TransposeOperation.None, n, k, m - k, one, c.From(k, 0), v.From(k, 0), one, work);
-                    else
-                        ops.MultiplyAndAddInPlace(TransposeOperation.ConjugateTranspose, TransposeOperation.ConjugateTranspose, n, k, m - k, one, c.From(k, 0), v.From(0, k), one, work);
-                }
-                ops.TriangularMultiplyInPlace(MatrixOperationSide.Right, MatrixTriangle.Upper, transt, MatrixDiagonal.NonUnitDiagonal, n, k, one, t, work);
+                ops.TriangularMultiplyInPlace(MatrixOperationSide.Right, v2Triangle, vOp, MatrixDiagonal.UnitDiagonal, n, k, one, v2, work);
+                if (rest > 0)
+                    ops.MultiplyAndAddInPlace(TransposeOperation.ConjugateTranspose, vOp, n, k, rest, one, c.From(restStart, 0), v1, one, work);
+                ops.TriangularMultiplyInPlace(MatrixOperationSide.Right, tTriangle, transt, MatrixDiagonal.NonUnitDiagonal, n, k, one, t, work);
                 // C := C - V * W^H.
-                if (m > k)
-                {
-                    if (columnwise)
-                        ops.MultiplyAndAddInPlace(TransposeOperation.None, TransposeOperation.ConjugateTranspose, m - k, n, k, -one, v.From(k, 0), work, one, c.From(k, 0));
-                    else
-                        ops.MultiplyAndAddInPlace(TransposeOperation.ConjugateTranspose, TransposeOperation.ConjugateTranspose, m - k, n, k, -one, v.From(0, k), work, one, c.From(k, 0));
-                }
-                ops.TriangularMultiplyInPlace(MatrixOperationSide.Right, v1Triangle, v1OpH, MatrixDiagonal.UnitDiagonal, n, k, one, v, work);
+                if (rest > 0)
+                    ops.MultiplyAndAddInPlace(vOp, TransposeOperation.ConjugateTranspose, rest, n, k, -one, v1, work, one, c.From(restStart, 0));
+                ops.TriangularMultiplyInPlace(MatrixOperationSide.Right, v2Triangle, vOpH, MatrixDiagonal.UnitDiagonal, n, k, one, v2, work);
                 for (int j = 0; j < k; j++)
-                    for (int i = 0; i < n; i++)
-                        c[j, i] = c[j, i] - DoubleComplex.Conjugate(work[i, j]);
+                    for (int i = 0; i < width; i++)
+                        c[blockStart + j, i] = c[blockStart + j, i] - DoubleComplex.Conjugate(work[i, j]);
             }
             else
             {
-                // W := C * V (m by k), starting from the first k columns of c.
+                // W := C * V (m by k).
                 for (int j = 0; j < k; j++)
-                    ops.Copy(m, c.Column(j), work.Column(j));
-                ops.TriangularMultiplyInPlace(MatrixOperationSide.Right, v1Triangle, v1Op, MatrixDiagonal.UnitDiagonal, m, k, one, v, work);
-                if (n > k)
-                {
-                    if (columnwise)
-                        ops.MultiplyAndAddInPlace(TransposeOperation.None, TransposeOperation.None, m, k, n - k, one, c.From(0, k), v.From(k, 0), one, work);
-                    else
-                        ops.MultiplyAndAddInPlace(TransposeOperation.None, TransposeOperation.ConjugateTranspose, m, k, n - k, one, c.From(0, k), v.From(0, k), one, work);
-                }
-                ops.TriangularMultiplyInPlace(MatrixOperationSide.Right, MatrixTriangle.Upper, trans, MatrixDiagonal.NonUnitDiagonal, m, k, one, t, work);
+                    ops.Copy(m, c.Column(blockStart + j), work.Column(j));
+                ops.TriangularMultiplyInPlace(MatrixOperationSide.Right, v2Triangle, vOp, MatrixDiagonal.UnitDiagonal, m, k, one, v2, work);
+                if (rest > 0)
+                    ops.MultiplyAndAddInPlace(TransposeOperation.None, vOp, m, k, rest, one, c.From(0, restStart), v1, one, work);
+                ops.TriangularMultiplyInPlace(MatrixOperationSide.Right, tTriangle, trans, MatrixDiagonal.NonUnitDiagonal, m, k, one, t, work);
                 // C := C - W * V^H.
-                if (n > k)
-                {
-                    if (columnwise)
-                        ops.MultiplyAndAddInPlace(TransposeOperation.None, TransposeOperation.ConjugateTranspose, m, n - k, k, -one, work, v.From(k, 0), one, c.From(0, k));
-                    else
-                        ops.MultiplyAndAddInPlace(TransposeOperation.None, TransposeOperation.None, m, n - k, k, -one, work, v.From(0, k), one, c.From(0, k));
-                }
-                ops.TriangularMultiplyInPlace(MatrixOperationSide.Right, v1Triangle, v1OpH, MatrixDiagonal.UnitDiagonal, m, k, one, v, work);
+                if (rest > 0)
+                    ops.MultiplyAndAddInPlace(TransposeOperation.None, vOpH, m, rest, k, -one, work, v1, one, c.From(0, restStart));
+                ops.TriangularMultiplyInPlace(MatrixOperationSide.Right, v2Triangle, vOpH, MatrixDiagonal.UnitDiagonal, m, k, one, v2, work);
                 for (int j = 0; j < k; j++)
-                    for (int i = 0; i < m; i++)
-                        c[i, j] = c[i, j] - work[i, j];
+                    for (int i = 0; i < width; i++)
+                        c[i, blockStart + j] = c[i, blockStart + j] - work[i, j];
             }
         }
     }
