@@ -150,5 +150,106 @@ namespace Extreme
                         c[i, blockStart + j] = c[i, blockStart + j] - work[i, j];
             }
         }
+        /// <summary>
+        /// ZGEQR2: QR factorization A = Q * R of the complex m by n matrix a, unblocked. R is left
+        /// in the upper triangle; Q is the product of the reflectors stored below the diagonal
+        /// with scalars tau. work needs n entries.
+        /// </summary>
+        public static void ZGEQR2(int m, int n, Array2D<DoubleComplex> a, Array1D<DoubleComplex> tau, Array1D<DoubleComplex> work, out int info)
+        {
+            info = 0;
+            if (m < 0) info = -1;
+            else if (n < 0) info = -2;
+            else if (a.LeadingDimension < Math.Max(1, m)) info = -4;
+            if (info != 0)
+            {
+                Extreme.Mathematics.CoreImplementations.LinearAlgebra.XERBLA("ZGEQR2", -info);
+                return;
+            }
+            int k = Math.Min(m, n);
+            for (int i = 0; i < k; i++)
+            {
+                // Generate H(i) to annihilate a(i+1:m, i).
+                DoubleComplex beta = a[i, i];
+                DoubleComplex t;
+                ZLARFG(m - i, ref beta, a.ColumnFrom(Math.Min(i + 1, m - 1), i), out t);
+                tau[i] = t;
+                a[i, i] = beta;
+                if (i < n - 1)
+                {
+                    // Apply H(i)^H to a(i:m, i+1:n) from the left.
+                    DoubleComplex alpha = a[i, i];
+                    a[i, i] = DoubleComplex.One;
+                    ZLARF(MatrixOperationSide.Left, m - i, n - i - 1, a.ColumnFrom(i, i), DoubleComplex.Conjugate(tau[i]), a.From(i, i + 1), work);
+                    a[i, i] = alpha;
+                }
+            }
+        }
+
+        /// <summary>
+        /// ZGEQRF: QR factorization A = Q * R of the complex m by n matrix a, blocked. work needs
+        /// lwork &gt;= n entries (n * block size for the blocked form); lwork = -1 only returns the
+        /// optimal size in work[0].
+        /// </summary>
+        public static void ZGEQRF(int m, int n, Array2D<DoubleComplex> a, Array1D<DoubleComplex> tau, Array1D<DoubleComplex> work, int lwork, out int info)
+        {
+            info = 0;
+            int nb = Z(1, "ZGEQRF", " ", m, n, -1, -1);
+            work[0] = new DoubleComplex(n * nb, 0.0);
+            bool query = lwork == -1;
+            if (m < 0) info = -1;
+            else if (n < 0) info = -2;
+            else if (a.LeadingDimension < Math.Max(1, m)) info = -4;
+            else if (lwork < Math.Max(1, n) && !query) info = -7;
+            if (info != 0)
+            {
+                Extreme.Mathematics.CoreImplementations.LinearAlgebra.XERBLA("ZGEQRF", -info);
+                return;
+            }
+            if (query) return;
+            int k = Math.Min(m, n);
+            if (k == 0)
+            {
+                work[0] = DoubleComplex.One;
+                return;
+            }
+            int nbmin = 2;
+            int nx = 0;
+            int iws = n;
+            int ldwork = n;
+            if (nb > 1 && nb < k)
+            {
+                nx = Math.Max(0, Z(3, "ZGEQRF", " ", m, n, -1, -1));
+                if (nx < k)
+                {
+                    iws = ldwork * nb;
+                    if (lwork < iws)
+                    {
+                        nb = lwork / ldwork;
+                        nbmin = Math.Max(2, Z(2, "ZGEQRF", " ", m, n, -1, -1));
+                    }
+                }
+            }
+            int i = 0;
+            int iinfo;
+            if (nb >= nbmin && nb < k && nx < k)
+            {
+                for (i = 0; i < k - nx; i += nb)
+                {
+                    int ib = Math.Min(k - i, nb);
+                    ZGEQR2(m - i, ib, a.From(i, i), tau.From(i), work, out iinfo);
+                    if (i + ib < n)
+                    {
+                        // Form the triangular factor of the block reflector and apply its
+                        // conjugate transpose to the trailing columns.
+                        O('F', 'C', m - i, ib, a.From(i, i), tau.From(i), work.AsArray2DFrom(0, ldwork));
+                        O(MatrixOperationSide.Left, TransposeOperation.ConjugateTranspose, 'F', 'C', m - i, n - i - ib, ib, a.From(i, i), work.AsArray2DFrom(0, ldwork), a.From(i, i + ib), work.AsArray2DFrom(ib, ldwork));
+                    }
+                }
+            }
+            if (i < k)
+                ZGEQR2(m - i, n - i, a.From(i, i), tau.From(i), work, out iinfo);
+            work[0] = new DoubleComplex(iws, 0.0);
+        }
     }
 }

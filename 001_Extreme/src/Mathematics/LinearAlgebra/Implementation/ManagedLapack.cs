@@ -88,7 +88,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             int lwork = n * nb;
             ComplexVector work = new ComplexVector(lwork);
 
-            LapackRoutines.Zgeqrf(m, n, a, tau, work, lwork, out info);
+            RQ.ZGEQRF(m, n, a, tau, work, lwork, out info);
         }
 
 
