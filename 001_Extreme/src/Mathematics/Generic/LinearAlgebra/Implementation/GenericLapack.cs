@@ -393,7 +393,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)n * n * n))
 				nativeOperations.TriangularInvert(storageTriangle, diag, n, a, out info);
 			else
-				GenericLapackRoutines<T>.Trtri(storageTriangle, diag, n, a, out info);
+				BO<T>.V(storageTriangle, diag, n, a, out info);
 		}
 
 		public override void TriangularSolve(MatrixTriangle storageTriangle, TransposeOperation trans, MatrixDiagonal diag, int n, int nrhs, Array2D<T> a, Array2D<T> b, out int info)
