@@ -165,7 +165,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
 			// aRows, and the start and end of each column's run in aPointerB and aPointerE.
 			// Neither the arrays nor their lengths are checked here, so a caller's inconsistent
 			// pointers reach the kernel as they are.
-			ManagedSparseLinearAlgebraOperations.KC(
+			ManagedSparseLinearAlgebraOperations.ManagedMultiplyAndAddInPlace(
 				transA, m, n, k, alpha, structure, storageTriangle, matrixDiagonal,
 				a, aRows, aPointerB, aPointerE, b, beta, c);
 		}
