@@ -82,12 +82,12 @@ namespace Extreme
             // resultSwap is set for pivots in the second column, so the two unknowns come back in
             // swapped order. rowSwap is set for pivots in the second row, so the right-hand side
             // rows are read in swapped order.
-            resultSwap.O(new bool[] { false, false, true, true });
-            rowSwap.O(new bool[] { false, true, false, true });
+            resultSwap = new bool[] { false, false, true, true };
+            rowSwap = new bool[] { false, true, false, true };
             // Row k of this table lists, in crValues order, which entry becomes the pivot, the one
             // below it, the one beside it and the opposite one after a swap that brings element
             // k+1 to the top left. The values are one-based, so every lookup subtracts 1.
-            pivots.O(new int[] { 1, 2, 3, 4, 2, 1, 4, 3, 3, 4, 1, 2, 4, 3, 2, 1 });
+            pivots = new Array2D<int>(new int[] { 1, 2, 3, 4, 2, 1, 4, 3, 3, 4, 1, 2, 4, 3, 2, 1 }, 0, 4);
             // smallNumber and bigNumber are reciprocals. They are the thresholds for every
             // overflow test below. sMin is never below smallNumber, so dividing by a perturbed
             // pivot stays finite.
