@@ -697,5 +697,113 @@ namespace Extreme
                 }
             }
         }
+        /// <summary>
+        /// ZLARTG: generates a plane rotation with real cosine cs and complex sine sn such that
+        /// [cs sn; -conj(sn) cs] * [f; g] = [r; 0], with cs = 1 and sn = 0 when g = 0.
+        /// </summary>
+        public static void O(Complex<A> f, Complex<A> g, out A cs, out Complex<A> sn, out Complex<A> r)
+        {
+            A zero = Operations<A>.Zero;
+            A one = Operations<A>.One;
+            A safmin = DLAMCH('S');
+            A eps = DLAMCH('E');
+            A radix = DLAMCH('B');
+            int exponent = Operations<A>.ToInt32(Operations<A>.Divide(
+                Operations<A>.Divide(Operations<A>.Log(Operations<A>.Divide(safmin, eps)), Operations<A>.Log(radix)),
+                Operations<A>.FromInt32(2)));
+            A safmn2 = Operations<A>.Pow(radix, exponent);
+            A safmx2 = Operations<A>.Divide(one, safmn2);
+            Func<Complex<A>, A> abs1 = z => Operations<A>.Max(Operations<A>.Abs(z.Re), Operations<A>.Abs(z.Im));
+            Func<Complex<A>, A> abssq = z => Operations<A>.Add(Operations<A>.Multiply(z.Re, z.Re), Operations<A>.Multiply(z.Im, z.Im));
+            A scale = Operations<A>.Max(abs1(f), abs1(g));
+            Complex<A> fs = f;
+            Complex<A> gs = g;
+            int count = 0;
+            if (Operations<A>.GreaterThanOrEqual(scale, safmx2))
+            {
+                do
+                {
+                    count++;
+                    fs = fs * safmn2;
+                    gs = gs * safmn2;
+                    scale = Operations<A>.Multiply(scale, safmn2);
+                } while (Operations<A>.GreaterThanOrEqual(scale, safmx2) && count < 20);
+            }
+            else if (Operations<A>.LessThanOrEqual(scale, safmn2))
+            {
+                if (g.IsZero)
+                {
+                    cs = one;
+                    sn = Complex<A>.Zero;
+                    r = f;
+                    return;
+                }
+                do
+                {
+                    count--;
+                    fs = fs * safmx2;
+                    gs = gs * safmx2;
+                    scale = Operations<A>.Multiply(scale, safmx2);
+                } while (Operations<A>.LessThanOrEqual(scale, safmn2));
+            }
+            A f2 = abssq(fs);
+            A g2 = abssq(gs);
+            if (Operations<A>.LessThanOrEqual(f2, Operations<A>.Multiply(Operations<A>.Max(g2, one), safmin)))
+            {
+                // f is very small compared with g.
+                if (f.IsZero)
+                {
+                    cs = zero;
+                    r = new Complex<A>(Operations<A>.Hypot(g.Re, g.Im));
+                    A dd = Operations<A>.Hypot(gs.Re, gs.Im);
+                    sn = new Complex<A>(Operations<A>.Divide(gs.Re, dd), Operations<A>.Negate(Operations<A>.Divide(gs.Im, dd)));
+                    return;
+                }
+                A f2s = Operations<A>.Hypot(fs.Re, fs.Im);
+                A g2s = Operations<A>.Sqrt(g2);
+                cs = Operations<A>.Divide(f2s, g2s);
+                Complex<A> ff;
+                if (Operations<A>.GreaterThan(abs1(f), one))
+                {
+                    A d = Operations<A>.Hypot(f.Re, f.Im);
+                    ff = new Complex<A>(Operations<A>.Divide(f.Re, d), Operations<A>.Divide(f.Im, d));
+                }
+                else
+                {
+                    A dr = Operations<A>.Multiply(safmx2, f.Re);
+                    A di = Operations<A>.Multiply(safmx2, f.Im);
+                    A d = Operations<A>.Hypot(dr, di);
+                    ff = new Complex<A>(Operations<A>.Divide(dr, d), Operations<A>.Divide(di, d));
+                }
+                sn = ff * new Complex<A>(Operations<A>.Divide(gs.Re, g2s), Operations<A>.Negate(Operations<A>.Divide(gs.Im, g2s)));
+                r = cs * f + sn * g;
+            }
+            else
+            {
+                A f2s = Operations<A>.Sqrt(Operations<A>.Add(one, Operations<A>.Divide(g2, f2)));
+                r = fs * f2s;
+                cs = Operations<A>.Divide(one, f2s);
+                A d = Operations<A>.Add(f2, g2);
+                sn = new Complex<A>(Operations<A>.Divide(r.Re, d), Operations<A>.Divide(r.Im, d)) * Complex<A>.Conjugate(gs);
+                for (int i = 0; i < count; i++)
+                    r = r * safmx2;
+                for (int i = 0; i < -count; i++)
+                    r = r * safmn2;
+            }
+        }
+
+        /// <summary>
+        /// ZROT: applies the plane rotation with real cosine c and complex sine s to the pairs
+        /// (x[i], y[i]): x := c x + s y, y := c y - conj(s) x.
+        /// </summary>
+        public static void O(int n, ArraySlice<Complex<A>> x, ArraySlice<Complex<A>> y, A c, Complex<A> s)
+        {
+            for (int i = 0; i < n; i++)
+            {
+                Complex<A> temp = c * x[i] + s * y[i];
+                y[i] = c * y[i] - Complex<A>.Conjugate(s) * x[i];
+                x[i] = temp;
+            }
+        }
     }
 }
