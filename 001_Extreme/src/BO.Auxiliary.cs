@@ -1,6 +1,7 @@
 using System;
 using Extreme.Collections;
 using Extreme.Mathematics;
+using Extreme.Mathematics.LinearAlgebra.Implementation;
 
 namespace Extreme
 {
@@ -803,6 +804,132 @@ namespace Extreme
                 Complex<A> temp = c * x[i] + s * y[i];
                 y[i] = c * y[i] - Complex<A>.Conjugate(s) * x[i];
                 x[i] = temp;
+            }
+        }
+        /// <summary>
+        /// DLAS2: the singular values ssmin &lt;= ssmax of the 2 by 2 upper triangular matrix
+        /// [f g; 0 h], computed without overflow.
+        /// </summary>
+        public static void O(A f, A g, A h, out A ssmin, out A ssmax)
+        {
+            A zero = Operations<A>.Zero;
+            A one = Operations<A>.One;
+            A two = Operations<A>.FromInt32(2);
+            A fa = Operations<A>.Abs(f);
+            A ga = Operations<A>.Abs(g);
+            A ha = Operations<A>.Abs(h);
+            A fhmn = Operations<A>.Min(fa, ha);
+            A fhmx = Operations<A>.Max(fa, ha);
+            if (Operations<A>.IsZero(fhmn))
+            {
+                ssmin = zero;
+                if (Operations<A>.IsZero(fhmx))
+                {
+                    ssmax = ga;
+                }
+                else
+                {
+                    A ratio = Operations<A>.Divide(Operations<A>.Min(fhmx, ga), Operations<A>.Max(fhmx, ga));
+                    ssmax = Operations<A>.Multiply(Operations<A>.Max(fhmx, ga), Operations<A>.Sqrt(Operations<A>.Add(one, Operations<A>.Multiply(ratio, ratio))));
+                }
+            }
+            else if (Operations<A>.LessThan(ga, fhmx))
+            {
+                A as_ = Operations<A>.Add(one, Operations<A>.Divide(fhmn, fhmx));
+                A at = Operations<A>.Divide(Operations<A>.Subtract(fhmx, fhmn), fhmx);
+                A au = Operations<A>.Divide(ga, fhmx);
+                au = Operations<A>.Multiply(au, au);
+                A c = Operations<A>.Divide(two, Operations<A>.Add(
+                    Operations<A>.Sqrt(Operations<A>.Add(Operations<A>.Multiply(as_, as_), au)),
+                    Operations<A>.Sqrt(Operations<A>.Add(Operations<A>.Multiply(at, at), au))));
+                ssmin = Operations<A>.Multiply(fhmn, c);
+                ssmax = Operations<A>.Divide(fhmx, c);
+            }
+            else
+            {
+                A au = Operations<A>.Divide(fhmx, ga);
+                if (Operations<A>.IsZero(au))
+                {
+                    // Avoid possible harmful underflow when ga is huge compared with fhmx.
+                    ssmin = Operations<A>.Divide(Operations<A>.Multiply(fhmn, fhmx), ga);
+                    ssmax = ga;
+                }
+                else
+                {
+                    A as_ = Operations<A>.Add(one, Operations<A>.Divide(fhmn, fhmx));
+                    A at = Operations<A>.Divide(Operations<A>.Subtract(fhmx, fhmn), fhmx);
+                    A asau = Operations<A>.Multiply(as_, au);
+                    A atau = Operations<A>.Multiply(at, au);
+                    A c = Operations<A>.Divide(one, Operations<A>.Add(
+                        Operations<A>.Sqrt(Operations<A>.Add(one, Operations<A>.Multiply(asau, asau))),
+                        Operations<A>.Sqrt(Operations<A>.Add(one, Operations<A>.Multiply(atau, atau)))));
+                    ssmin = Operations<A>.Multiply(Operations<A>.Multiply(fhmn, c), au);
+                    ssmin = Operations<A>.Add(ssmin, ssmin);
+                    ssmax = Operations<A>.Divide(ga, Operations<A>.Add(c, c));
+                }
+            }
+        }
+
+        /// <summary>
+        /// ZLARFG: generates a complex elementary reflector H with H^H * [alpha; x] = [beta; 0],
+        /// beta real; alpha is overwritten by beta and x by the reflector vector, whose first
+        /// entry 1 is not stored. tau is zero when H is the identity.
+        /// </summary>
+        public static void V(int n, ref Complex<A> alpha, ArraySlice<Complex<A>> x, out Complex<A> tau)
+        {
+            var blas = Mathematics.Generic.CoreImplementations<A>.Blas;
+            tau = Complex<A>.Zero;
+            if (n <= 0) return;
+            A xnorm = blas.TwoNorm(n - 1, x);
+            A alphr = alpha.Re;
+            A alphi = alpha.Im;
+            if (Operations<A>.IsZero(xnorm) && Operations<A>.IsZero(alphi)) return;
+            A beta = Operations<A>.Negate(ManagedLapack.CopySign(AB(alphr, alphi, xnorm), alphr));
+            A safmin = Operations<A>.Divide(DLAMCH('S'), DLAMCH('E'));
+            A rsafmn = Operations<A>.Divide(Operations<A>.One, safmin);
+            int knt = 0;
+            if (Operations<A>.LessThan(Operations<A>.Abs(beta), safmin))
+            {
+                // xnorm and beta may be inaccurate; scale x and recompute them.
+                do
+                {
+                    knt++;
+                    blas.MultiplyInPlace(n - 1, rsafmn, x);
+                    beta = Operations<A>.Multiply(beta, rsafmn);
+                    alphi = Operations<A>.Multiply(alphi, rsafmn);
+                    alphr = Operations<A>.Multiply(alphr, rsafmn);
+                } while (Operations<A>.LessThan(Operations<A>.Abs(beta), safmin));
+                xnorm = blas.TwoNorm(n - 1, x);
+                alpha = new Complex<A>(alphr, alphi);
+                beta = Operations<A>.Negate(ManagedLapack.CopySign(AB(alphr, alphi, xnorm), alphr));
+            }
+            tau = new Complex<A>(Operations<A>.Divide(Operations<A>.Subtract(beta, alphr), beta), Operations<A>.Negate(Operations<A>.Divide(alphi, beta)));
+            alpha = O(Complex<A>.One, alpha - new Complex<A>(beta));
+            blas.MultiplyInPlace(n - 1, alpha, x);
+            for (int j = 0; j < knt; j++)
+                beta = Operations<A>.Multiply(beta, safmin);
+            alpha = new Complex<A>(beta);
+        }
+
+        /// <summary>
+        /// ZLARF: applies the complex elementary reflector H = I - tau * v * v^H to the m by n
+        /// matrix c from the left or the right. work needs n (left) or m (right) entries.
+        /// </summary>
+        public static void O(MatrixOperationSide side, int m, int n, ArraySlice<Complex<A>> v, Complex<A> tau, Array2D<Complex<A>> c, Array1D<Complex<A>> work)
+        {
+            if (tau.IsZero) return;
+            var blas = Mathematics.Generic.CoreImplementations<A>.Blas;
+            if (side == MatrixOperationSide.Left)
+            {
+                // work := C^H * v, then C := C - tau * v * work^H.
+                blas.MultiplyAndAddInPlace(TransposeOperation.ConjugateTranspose, m, n, Complex<A>.One, c, v, Complex<A>.Zero, work);
+                blas.ConjugateRankUpdate(m, n, -tau, v, work, c);
+            }
+            else
+            {
+                // work := C * v, then C := C - tau * work * v^H.
+                blas.MultiplyAndAddInPlace(TransposeOperation.None, m, n, Complex<A>.One, c, v, Complex<A>.Zero, work);
+                blas.ConjugateRankUpdate(m, n, -tau, work, v, c);
             }
         }
     }

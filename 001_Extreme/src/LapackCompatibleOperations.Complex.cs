@@ -248,7 +248,7 @@ namespace Extreme
                             // into the matching columns of z through work and then copied back.
                             RQ.V('I', m, d.From(start), e.From(start), rwork.AsArray2DFrom(0, m), rwork.From(m * m), out info);
                             RQ.O(n, m, z.From(0, start), rwork.AsArray2DFrom(0, m), work.AsArray2DFrom(0, n), rwork.From(m * m));
-                            RQ.O(Extreme.Mathematics.MatrixTriangle.Both, n, m, work.AsArray2DFrom(0, n), z.From(0, start));
+                            ManagedLapack.ZLACPY(Extreme.Mathematics.MatrixTriangle.Both, n, m, work.AsArray2DFrom(0, n), z.From(0, start));
                             if (info > 0)
                             {
                                 // The failing block is reported as (first row, last row), both
@@ -722,7 +722,7 @@ namespace Extreme
             // .. Set the constants to control overflow.
             unfl = RQ.DLAMCH('S');
             ovfl = 1d / unfl;
-            RQ.O(ref unfl, ref ovfl);
+            RQ.Ignore(ref unfl, ref ovfl);
             ulp = RQ.DLAMCH('P');
             // smlnum grows with n and 1/ulp, so the perturbed pivots stay well above underflow.
             smlnum = unfl * (n / ulp);
@@ -778,7 +778,7 @@ namespace Extreme
 
                     if (ki > 0)
                     {
-                        RQ.O(Extreme.Mathematics.MatrixTriangle.Upper, Extreme.Mathematics.TransposeOperation.None, Extreme.Mathematics.MatrixDiagonal.NonUnitDiagonal, Extreme.Mathematics.MatrixNorm.OneNorm,
+                        ManagedLapack.ZLATRS(Extreme.Mathematics.MatrixTriangle.Upper, Extreme.Mathematics.TransposeOperation.None, Extreme.Mathematics.MatrixDiagonal.NonUnitDiagonal, Extreme.Mathematics.MatrixNorm.OneNorm,
                             ki, t, work.From(0), out scale, rwork, out info);
                         // The solve may scale the right-hand side down, so the unit component at
                         // ki becomes scale to keep the vector consistent.
@@ -854,7 +854,7 @@ namespace Extreme
 
                     if (ki + 1 < n)
                     {
-                        RQ.O(Extreme.Mathematics.MatrixTriangle.Upper, Extreme.Mathematics.TransposeOperation.ConjugateTranspose, Extreme.Mathematics.MatrixDiagonal.NonUnitDiagonal, Extreme.Mathematics.MatrixNorm.OneNorm,
+                        ManagedLapack.ZLATRS(Extreme.Mathematics.MatrixTriangle.Upper, Extreme.Mathematics.TransposeOperation.ConjugateTranspose, Extreme.Mathematics.MatrixDiagonal.NonUnitDiagonal, Extreme.Mathematics.MatrixNorm.OneNorm,
                             n - ki - 1, t.From(ki + 1, ki + 1), work.From(ki + 1), out scale, rwork, out info);
                         work[ki] = new VEC(scale);
                     }

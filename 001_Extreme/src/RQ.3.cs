@@ -3,6 +3,7 @@ using Extreme.Collections;
 using Extreme.Mathematics;
 using Extreme.Mathematics.Generic;
 using Extreme.Mathematics.Implementation;
+using static Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack;
 
 namespace Extreme
 {
@@ -352,7 +353,7 @@ namespace Extreme
 
             // A Householder reflector reduces x to a11 times e1. Its leading entry is then set to
             // one so that x holds the reflector vector used for the update below.
-            V(count, ref xValues.Values[x.GetIndex(0)], xValues.From(incx, incx), out tau);
+            ZLARFG(count, ref xValues.Values[x.GetIndex(0)], xValues.From(incx, incx), out tau);
             a11 = xValues[0];
             xValues[0] = DoubleComplex.One;
             // Applying the reflector to y takes the form y -= conj(tau)*(x^H y)*x. The conjugate
@@ -361,7 +362,7 @@ namespace Extreme
             operations.MultiplyAndAddInPlace(count, c, x, y);
             // A second reflector, built on y from the second element onward, leaves the 2x2 upper
             // triangle [a11 a12; 0 a22]. Its singular values are the same as those of [x y].
-            V(count - 1, ref yValues.Values[y.GetIndex(incy)], yValues.From(2 * incy, incy), out tau);
+            ZLARFG(count - 1, ref yValues.Values[y.GetIndex(incy)], yValues.From(2 * incy, incy), out tau);
             a12 = yValues[0];
             a22 = yValues[incy];
             O(
