@@ -932,5 +932,52 @@ namespace Extreme
                 blas.ConjugateRankUpdate(m, n, -tau, work, v, c);
             }
         }
+        /// <summary>
+        /// DLACPY/ZLACPY: copies the strictly-and-diagonal upper (uplo Upper), lower (uplo Lower)
+        /// or whole (otherwise) part of the m by n matrix a to b.
+        /// </summary>
+        public static void O<E>(MatrixTriangle uplo, int m, int n, Array2D<E> a, Array2D<E> b)
+        {
+            for (int j = 0; j < n; j++)
+            {
+                int first = uplo == MatrixTriangle.Lower ? j : 0;
+                int last = uplo == MatrixTriangle.Upper ? Math.Min(j, m - 1) : m - 1;
+                for (int i = first; i <= last; i++)
+                    b[i, j] = a[i, j];
+            }
+        }
+
+        /// <summary>
+        /// ZLASR: as DLASR, for a complex matrix a and real rotations (c(k), s(k)).
+        /// </summary>
+        public static void O(MatrixOperationSide side, char pivot, char direct, int m, int n, Array1D<A> c, Array1D<A> s, Array2D<Complex<A>> a)
+        {
+            if (m == 0 || n == 0) return;
+            bool forward = direct == 'F';
+            bool left = side == MatrixOperationSide.Left;
+            int count = left ? m - 1 : n - 1;
+            int last = count;
+            for (int step = 0; step < count; step++)
+            {
+                int j = forward ? step : count - 1 - step;
+                A ctemp = c[j];
+                A stemp = s[j];
+                if (Operations<A>.IsOne(ctemp) && Operations<A>.IsZero(stemp)) continue;
+                int p, q;
+                if (pivot == 'V') { p = j; q = j + 1; }
+                else if (pivot == 'T') { p = 0; q = j + 1; }
+                else { p = j; q = last; }
+                int size = left ? n : m;
+                for (int i = 0; i < size; i++)
+                {
+                    Complex<A> xp = left ? a[p, i] : a[i, p];
+                    Complex<A> xq = left ? a[q, i] : a[i, q];
+                    Complex<A> newQ = ctemp * xq - stemp * xp;
+                    Complex<A> newP = stemp * xq + ctemp * xp;
+                    if (left) { a[p, i] = newP; a[q, i] = newQ; }
+                    else { a[i, p] = newP; a[i, q] = newQ; }
+                }
+            }
+        }
     }
 }
