@@ -1,6 +1,7 @@
 using System;
 using Extreme.Collections;
 using Extreme.Mathematics;
+using Extreme.Mathematics.LinearAlgebra.Implementation;
 
 namespace Extreme
 {
@@ -694,6 +695,287 @@ namespace Extreme
                     index[i - 1] = ind1;
                     i++;
                     ind1 += dtrd1;
+                }
+            }
+        }
+        /// <summary>
+        /// ZLARTG: generates a plane rotation with real cosine cs and complex sine sn such that
+        /// [cs sn; -conj(sn) cs] * [f; g] = [r; 0], with cs = 1 and sn = 0 when g = 0.
+        /// </summary>
+        public static void O(Complex<A> f, Complex<A> g, out A cs, out Complex<A> sn, out Complex<A> r)
+        {
+            A zero = Operations<A>.Zero;
+            A one = Operations<A>.One;
+            A safmin = DLAMCH('S');
+            A eps = DLAMCH('E');
+            A radix = DLAMCH('B');
+            int exponent = Operations<A>.ToInt32(Operations<A>.Divide(
+                Operations<A>.Divide(Operations<A>.Log(Operations<A>.Divide(safmin, eps)), Operations<A>.Log(radix)),
+                Operations<A>.FromInt32(2)));
+            A safmn2 = Operations<A>.Pow(radix, exponent);
+            A safmx2 = Operations<A>.Divide(one, safmn2);
+            Func<Complex<A>, A> abs1 = z => Operations<A>.Max(Operations<A>.Abs(z.Re), Operations<A>.Abs(z.Im));
+            Func<Complex<A>, A> abssq = z => Operations<A>.Add(Operations<A>.Multiply(z.Re, z.Re), Operations<A>.Multiply(z.Im, z.Im));
+            A scale = Operations<A>.Max(abs1(f), abs1(g));
+            Complex<A> fs = f;
+            Complex<A> gs = g;
+            int count = 0;
+            if (Operations<A>.GreaterThanOrEqual(scale, safmx2))
+            {
+                do
+                {
+                    count++;
+                    fs = fs * safmn2;
+                    gs = gs * safmn2;
+                    scale = Operations<A>.Multiply(scale, safmn2);
+                } while (Operations<A>.GreaterThanOrEqual(scale, safmx2) && count < 20);
+            }
+            else if (Operations<A>.LessThanOrEqual(scale, safmn2))
+            {
+                if (g.IsZero)
+                {
+                    cs = one;
+                    sn = Complex<A>.Zero;
+                    r = f;
+                    return;
+                }
+                do
+                {
+                    count--;
+                    fs = fs * safmx2;
+                    gs = gs * safmx2;
+                    scale = Operations<A>.Multiply(scale, safmx2);
+                } while (Operations<A>.LessThanOrEqual(scale, safmn2));
+            }
+            A f2 = abssq(fs);
+            A g2 = abssq(gs);
+            if (Operations<A>.LessThanOrEqual(f2, Operations<A>.Multiply(Operations<A>.Max(g2, one), safmin)))
+            {
+                // f is very small compared with g.
+                if (f.IsZero)
+                {
+                    cs = zero;
+                    r = new Complex<A>(Operations<A>.Hypot(g.Re, g.Im));
+                    A dd = Operations<A>.Hypot(gs.Re, gs.Im);
+                    sn = new Complex<A>(Operations<A>.Divide(gs.Re, dd), Operations<A>.Negate(Operations<A>.Divide(gs.Im, dd)));
+                    return;
+                }
+                A f2s = Operations<A>.Hypot(fs.Re, fs.Im);
+                A g2s = Operations<A>.Sqrt(g2);
+                cs = Operations<A>.Divide(f2s, g2s);
+                Complex<A> ff;
+                if (Operations<A>.GreaterThan(abs1(f), one))
+                {
+                    A d = Operations<A>.Hypot(f.Re, f.Im);
+                    ff = new Complex<A>(Operations<A>.Divide(f.Re, d), Operations<A>.Divide(f.Im, d));
+                }
+                else
+                {
+                    A dr = Operations<A>.Multiply(safmx2, f.Re);
+                    A di = Operations<A>.Multiply(safmx2, f.Im);
+                    A d = Operations<A>.Hypot(dr, di);
+                    ff = new Complex<A>(Operations<A>.Divide(dr, d), Operations<A>.Divide(di, d));
+                }
+                sn = ff * new Complex<A>(Operations<A>.Divide(gs.Re, g2s), Operations<A>.Negate(Operations<A>.Divide(gs.Im, g2s)));
+                r = cs * f + sn * g;
+            }
+            else
+            {
+                A f2s = Operations<A>.Sqrt(Operations<A>.Add(one, Operations<A>.Divide(g2, f2)));
+                r = fs * f2s;
+                cs = Operations<A>.Divide(one, f2s);
+                A d = Operations<A>.Add(f2, g2);
+                sn = new Complex<A>(Operations<A>.Divide(r.Re, d), Operations<A>.Divide(r.Im, d)) * Complex<A>.Conjugate(gs);
+                for (int i = 0; i < count; i++)
+                    r = r * safmx2;
+                for (int i = 0; i < -count; i++)
+                    r = r * safmn2;
+            }
+        }
+
+        /// <summary>
+        /// ZROT: applies the plane rotation with real cosine c and complex sine s to the pairs
+        /// (x[i], y[i]): x := c x + s y, y := c y - conj(s) x.
+        /// </summary>
+        public static void O(int n, ArraySlice<Complex<A>> x, ArraySlice<Complex<A>> y, A c, Complex<A> s)
+        {
+            for (int i = 0; i < n; i++)
+            {
+                Complex<A> temp = c * x[i] + s * y[i];
+                y[i] = c * y[i] - Complex<A>.Conjugate(s) * x[i];
+                x[i] = temp;
+            }
+        }
+        /// <summary>
+        /// DLAS2: the singular values ssmin &lt;= ssmax of the 2 by 2 upper triangular matrix
+        /// [f g; 0 h], computed without overflow.
+        /// </summary>
+        public static void O(A f, A g, A h, out A ssmin, out A ssmax)
+        {
+            A zero = Operations<A>.Zero;
+            A one = Operations<A>.One;
+            A two = Operations<A>.FromInt32(2);
+            A fa = Operations<A>.Abs(f);
+            A ga = Operations<A>.Abs(g);
+            A ha = Operations<A>.Abs(h);
+            A fhmn = Operations<A>.Min(fa, ha);
+            A fhmx = Operations<A>.Max(fa, ha);
+            if (Operations<A>.IsZero(fhmn))
+            {
+                ssmin = zero;
+                if (Operations<A>.IsZero(fhmx))
+                {
+                    ssmax = ga;
+                }
+                else
+                {
+                    A ratio = Operations<A>.Divide(Operations<A>.Min(fhmx, ga), Operations<A>.Max(fhmx, ga));
+                    ssmax = Operations<A>.Multiply(Operations<A>.Max(fhmx, ga), Operations<A>.Sqrt(Operations<A>.Add(one, Operations<A>.Multiply(ratio, ratio))));
+                }
+            }
+            else if (Operations<A>.LessThan(ga, fhmx))
+            {
+                A as_ = Operations<A>.Add(one, Operations<A>.Divide(fhmn, fhmx));
+                A at = Operations<A>.Divide(Operations<A>.Subtract(fhmx, fhmn), fhmx);
+                A au = Operations<A>.Divide(ga, fhmx);
+                au = Operations<A>.Multiply(au, au);
+                A c = Operations<A>.Divide(two, Operations<A>.Add(
+                    Operations<A>.Sqrt(Operations<A>.Add(Operations<A>.Multiply(as_, as_), au)),
+                    Operations<A>.Sqrt(Operations<A>.Add(Operations<A>.Multiply(at, at), au))));
+                ssmin = Operations<A>.Multiply(fhmn, c);
+                ssmax = Operations<A>.Divide(fhmx, c);
+            }
+            else
+            {
+                A au = Operations<A>.Divide(fhmx, ga);
+                if (Operations<A>.IsZero(au))
+                {
+                    // Avoid possible harmful underflow when ga is huge compared with fhmx.
+                    ssmin = Operations<A>.Divide(Operations<A>.Multiply(fhmn, fhmx), ga);
+                    ssmax = ga;
+                }
+                else
+                {
+                    A as_ = Operations<A>.Add(one, Operations<A>.Divide(fhmn, fhmx));
+                    A at = Operations<A>.Divide(Operations<A>.Subtract(fhmx, fhmn), fhmx);
+                    A asau = Operations<A>.Multiply(as_, au);
+                    A atau = Operations<A>.Multiply(at, au);
+                    A c = Operations<A>.Divide(one, Operations<A>.Add(
+                        Operations<A>.Sqrt(Operations<A>.Add(one, Operations<A>.Multiply(asau, asau))),
+                        Operations<A>.Sqrt(Operations<A>.Add(one, Operations<A>.Multiply(atau, atau)))));
+                    ssmin = Operations<A>.Multiply(Operations<A>.Multiply(fhmn, c), au);
+                    ssmin = Operations<A>.Add(ssmin, ssmin);
+                    ssmax = Operations<A>.Divide(ga, Operations<A>.Add(c, c));
+                }
+            }
+        }
+
+        /// <summary>
+        /// ZLARFG: generates a complex elementary reflector H with H^H * [alpha; x] = [beta; 0],
+        /// beta real; alpha is overwritten by beta and x by the reflector vector, whose first
+        /// entry 1 is not stored. tau is zero when H is the identity.
+        /// </summary>
+        public static void V(int n, ref Complex<A> alpha, ArraySlice<Complex<A>> x, out Complex<A> tau)
+        {
+            var blas = Mathematics.Generic.CoreImplementations<A>.Blas;
+            tau = Complex<A>.Zero;
+            if (n <= 0) return;
+            A xnorm = blas.TwoNorm(n - 1, x);
+            A alphr = alpha.Re;
+            A alphi = alpha.Im;
+            if (Operations<A>.IsZero(xnorm) && Operations<A>.IsZero(alphi)) return;
+            A beta = Operations<A>.Negate(ManagedLapack.CopySign(AB(alphr, alphi, xnorm), alphr));
+            A safmin = Operations<A>.Divide(DLAMCH('S'), DLAMCH('E'));
+            A rsafmn = Operations<A>.Divide(Operations<A>.One, safmin);
+            int knt = 0;
+            if (Operations<A>.LessThan(Operations<A>.Abs(beta), safmin))
+            {
+                // xnorm and beta may be inaccurate; scale x and recompute them.
+                do
+                {
+                    knt++;
+                    blas.MultiplyInPlace(n - 1, rsafmn, x);
+                    beta = Operations<A>.Multiply(beta, rsafmn);
+                    alphi = Operations<A>.Multiply(alphi, rsafmn);
+                    alphr = Operations<A>.Multiply(alphr, rsafmn);
+                } while (Operations<A>.LessThan(Operations<A>.Abs(beta), safmin));
+                xnorm = blas.TwoNorm(n - 1, x);
+                alpha = new Complex<A>(alphr, alphi);
+                beta = Operations<A>.Negate(ManagedLapack.CopySign(AB(alphr, alphi, xnorm), alphr));
+            }
+            tau = new Complex<A>(Operations<A>.Divide(Operations<A>.Subtract(beta, alphr), beta), Operations<A>.Negate(Operations<A>.Divide(alphi, beta)));
+            alpha = O(Complex<A>.One, alpha - new Complex<A>(beta));
+            blas.MultiplyInPlace(n - 1, alpha, x);
+            for (int j = 0; j < knt; j++)
+                beta = Operations<A>.Multiply(beta, safmin);
+            alpha = new Complex<A>(beta);
+        }
+
+        /// <summary>
+        /// ZLARF: applies the complex elementary reflector H = I - tau * v * v^H to the m by n
+        /// matrix c from the left or the right. work needs n (left) or m (right) entries.
+        /// </summary>
+        public static void O(MatrixOperationSide side, int m, int n, ArraySlice<Complex<A>> v, Complex<A> tau, Array2D<Complex<A>> c, Array1D<Complex<A>> work)
+        {
+            if (tau.IsZero) return;
+            var blas = Mathematics.Generic.CoreImplementations<A>.Blas;
+            if (side == MatrixOperationSide.Left)
+            {
+                // work := C^H * v, then C := C - tau * v * work^H.
+                blas.MultiplyAndAddInPlace(TransposeOperation.ConjugateTranspose, m, n, Complex<A>.One, c, v, Complex<A>.Zero, work);
+                blas.ConjugateRankUpdate(m, n, -tau, v, work, c);
+            }
+            else
+            {
+                // work := C * v, then C := C - tau * work * v^H.
+                blas.MultiplyAndAddInPlace(TransposeOperation.None, m, n, Complex<A>.One, c, v, Complex<A>.Zero, work);
+                blas.ConjugateRankUpdate(m, n, -tau, work, v, c);
+            }
+        }
+        /// <summary>
+        /// DLACPY/ZLACPY: copies the strictly-and-diagonal upper (uplo Upper), lower (uplo Lower)
+        /// or whole (otherwise) part of the m by n matrix a to b.
+        /// </summary>
+        public static void O<E>(MatrixTriangle uplo, int m, int n, Array2D<E> a, Array2D<E> b)
+        {
+            for (int j = 0; j < n; j++)
+            {
+                int first = uplo == MatrixTriangle.Lower ? j : 0;
+                int last = uplo == MatrixTriangle.Upper ? Math.Min(j, m - 1) : m - 1;
+                for (int i = first; i <= last; i++)
+                    b[i, j] = a[i, j];
+            }
+        }
+
+        /// <summary>
+        /// ZLASR: as DLASR, for a complex matrix a and real rotations (c(k), s(k)).
+        /// </summary>
+        public static void O(MatrixOperationSide side, char pivot, char direct, int m, int n, Array1D<A> c, Array1D<A> s, Array2D<Complex<A>> a)
+        {
+            if (m == 0 || n == 0) return;
+            bool forward = direct == 'F';
+            bool left = side == MatrixOperationSide.Left;
+            int count = left ? m - 1 : n - 1;
+            int last = count;
+            for (int step = 0; step < count; step++)
+            {
+                int j = forward ? step : count - 1 - step;
+                A ctemp = c[j];
+                A stemp = s[j];
+                if (Operations<A>.IsOne(ctemp) && Operations<A>.IsZero(stemp)) continue;
+                int p, q;
+                if (pivot == 'V') { p = j; q = j + 1; }
+                else if (pivot == 'T') { p = 0; q = j + 1; }
+                else { p = j; q = last; }
+                int size = left ? n : m;
+                for (int i = 0; i < size; i++)
+                {
+                    Complex<A> xp = left ? a[p, i] : a[i, p];
+                    Complex<A> xq = left ? a[q, i] : a[i, q];
+                    Complex<A> newQ = ctemp * xq - stemp * xp;
+                    Complex<A> newP = stemp * xq + ctemp * xp;
+                    if (left) { a[p, i] = newP; a[q, i] = newQ; }
+                    else { a[i, p] = newP; a[i, q] = newQ; }
                 }
             }
         }
