@@ -239,5 +239,261 @@ Namespace Charting
 
 #End Region
 
+#Region "More minimum, maximum, swap and range forms"
+
+        ''' <summary>The larger of two values.</summary>
+        Public Function Max(ByVal a As Double, ByVal b As Double) As Double
+            Return ScaleValue(a, b)
+        End Function
+
+        ''' <summary>The larger of two values.</summary>
+        Public Function MaxValue(ByVal a As Double, ByVal b As Double) As Double
+            Return ScaleValue(a, b)
+        End Function
+
+        ''' <summary>The larger of two values.</summary>
+        Public Function ScaleValueUp(ByVal a As Double, ByVal b As Double) As Double
+            Return ScaleValue(a, b)
+        End Function
+
+        ''' <summary>The larger of two integers.</summary>
+        Public Function MaxInt(ByVal a As Integer, ByVal b As Integer) As Integer
+            If a > b Then Return a Else Return b
+        End Function
+
+        ''' <summary>The smaller of two integers.</summary>
+        Public Function MinInteger(ByVal a As Integer, ByVal b As Integer) As Integer
+            Return MinInt(a, b)
+        End Function
+
+        ''' <summary>The smaller of two integers.</summary>
+        Public Function MinOf(ByVal a As Integer, ByVal b As Integer) As Integer
+            Return MinInt(a, b)
+        End Function
+
+        ''' <summary>The smaller of two values.</summary>
+        Public Function MinNum(ByVal a As Double, ByVal b As Double) As Double
+            Return Min(a, b)
+        End Function
+
+        ''' <summary>The smaller of two values.</summary>
+        Public Function MinPlot(ByVal a As Double, ByVal b As Double) As Double
+            Return Min(a, b)
+        End Function
+
+        ''' <summary>The smaller of two values.</summary>
+        Public Function Smaller(ByVal a As Double, ByVal b As Double) As Double
+            Return Min(a, b)
+        End Function
+
+        ''' <summary>The smaller of two values.</summary>
+        Public Function cJJMinNumber(ByVal a As Double, ByVal b As Double) As Double
+            Return Min(a, b)
+        End Function
+
+        ''' <summary>The smaller of two values.</summary>
+        Public Function fmin(ByVal a As Double, ByVal b As Double) As Double
+            Return Min(a, b)
+        End Function
+
+        ''' <summary>The smaller of two values.</summary>
+        Public Function ClipCX(ByVal a As Double, ByVal b As Double) As Double
+            Return Min(a, b)
+        End Function
+
+        ''' <summary>The smaller of two values: a value held by the user, kept inside the data's bound.</summary>
+        Public Function ScaleMaxValue(ByVal a As Double, ByVal b As Double) As Double
+            Return Min(a, b)
+        End Function
+
+        ''' <summary>The smaller of two values.</summary>
+        Public Function ScaleValueLow(ByVal a As Double, ByVal b As Double) As Double
+            Return Min(a, b)
+        End Function
+
+        ''' <summary>A count held to at most limit.</summary>
+        Public Function BoundValue(ByVal count As Integer, ByVal limit As Integer) As Integer
+            Return MinInt(count, limit)
+        End Function
+
+        ''' <summary>The smallest of two or three values.</summary>
+        Public Function GetMinimum(ByVal a As Double, ByVal b As Double, Optional ByVal c As Double = Double.MaxValue) As Double
+            Return Min(Min(a, b), c)
+        End Function
+
+        ''' <summary>Exchanges two values.</summary>
+        Public Sub Exchange(ByRef a As Double, ByRef b As Double)
+            Swap(a, b)
+        End Sub
+
+        ''' <summary>Exchanges two doubles.</summary>
+        Public Sub FD_Swap(ByRef a As Double, ByRef b As Double)
+            Swap(a, b)
+        End Sub
+
+        ''' <summary>Exchanges two integers.</summary>
+        Public Sub FI_Swap(ByRef a As Integer, ByRef b As Integer)
+            Swap(a, b)
+        End Sub
+
+        ''' <summary>Exchanges two doubles.</summary>
+        Public Sub Swap2Doubles(ByRef a As Double, ByRef b As Double)
+            Swap(a, b)
+        End Sub
+
+        ''' <summary>Widens [low, high] to take in value (same as UpdateRange).</summary>
+        Public Sub UpdateMinMax(ByVal value As Double, ByRef low As Double, ByRef high As Double)
+            UpdateRange(value, low, high)
+        End Sub
+
+        ''' <summary>Widens [low, high] to take in value (same as UpdateRange).</summary>
+        Public Sub TrackMinMax(ByVal value As Double, ByRef low As Double, ByRef high As Double)
+            UpdateRange(value, low, high)
+        End Sub
+
+        ''' <summary>Widens [low, high] to take in value (same as UpdateRange).</summary>
+        Public Sub FindXYMinMax(ByVal value As Double, ByRef low As Double, ByRef high As Double)
+            UpdateRange(value, low, high)
+        End Sub
+
+        ''' <summary>Widens [low, high] to take in a limit or specification value (same as UpdateRange).</summary>
+        Public Sub TrackExtremes(ByVal value As Double, ByRef low As Double, ByRef high As Double)
+            UpdateRange(value, low, high)
+        End Sub
+
+        ''' <summary>Widens [low, high] to take in a limit or specification value (same as UpdateRange).</summary>
+        Public Sub TrackLimitRange(ByVal value As Double, ByRef low As Double, ByRef high As Double)
+            UpdateRange(value, low, high)
+        End Sub
+
+        ''' <summary>Widens [low, high] to take in a limit or specification value (same as UpdateRange).</summary>
+        Public Sub MinMaxLimit(ByVal value As Double, ByRef low As Double, ByRef high As Double)
+            UpdateRange(value, low, high)
+        End Sub
+
+        ''' <summary>Widens [low, high] to take in a limit or specification value (same as UpdateRange).</summary>
+        Public Sub StrikeArrayMinMax(ByVal value As Double, ByRef low As Double, ByRef high As Double)
+            UpdateRange(value, low, high)
+        End Sub
+
+        ''' <summary>Widens [low, high] to take in a limit or specification value (same as UpdateRange).</summary>
+        Public Sub TestMaxMin(ByVal value As Double, ByRef low As Double, ByRef high As Double)
+            UpdateRange(value, low, high)
+        End Sub
+
+        ''' <summary>Widens [low, high] to take in a limit or specification value (same as UpdateRange).</summary>
+        Public Sub AdjustPrimaryLimit(ByVal value As Double, ByRef low As Double, ByRef high As Double)
+            UpdateRange(value, low, high)
+        End Sub
+
+        ''' <summary>Widens [low, high] to take in a limit or specification value (same as UpdateRange).</summary>
+        Public Sub ClampToLimits(ByVal value As Double, ByRef low As Double, ByRef high As Double)
+            UpdateRange(value, low, high)
+        End Sub
+
+        ''' <summary>Widens [low, high] to take in a limit or specification value (same as UpdateRange).</summary>
+        Public Sub CompareWithUSLLSL(ByVal value As Double, ByRef low As Double, ByRef high As Double)
+            UpdateRange(value, low, high)
+        End Sub
+
+        ''' <summary>Widens [low, high] to take in a limit or specification value (same as UpdateRange).</summary>
+        Public Sub ExpandRange(ByVal value As Double, ByRef low As Double, ByRef high As Double)
+            UpdateRange(value, low, high)
+        End Sub
+
+        ''' <summary>Widens [low, high] to take in a limit or specification value (same as UpdateRange).</summary>
+        Public Sub ExtendRange(ByVal value As Double, ByRef low As Double, ByRef high As Double)
+            UpdateRange(value, low, high)
+        End Sub
+
+        ''' <summary>Widens [low, high] to take in a limit or specification value (same as UpdateRange).</summary>
+        Public Sub GetLimits(ByVal value As Double, ByRef low As Double, ByRef high As Double)
+            UpdateRange(value, low, high)
+        End Sub
+
+        ''' <summary>Widens [low, high] to take in a limit or specification value (same as UpdateRange).</summary>
+        Public Sub GetDisplayMinMax(ByVal value As Double, ByRef low As Double, ByRef high As Double)
+            UpdateRange(value, low, high)
+        End Sub
+
+#End Region
+
+#Region "More conversions and elementary functions"
+
+        ''' <summary>value as a number when it is one, else fallback.</summary>
+        Public Function ToDouble(ByVal value As Object, ByVal fallback As Double) As Double
+            If value Is Nothing OrElse IsDBNull(value) OrElse Not IsNumeric(value) Then Return fallback
+            Return CDbl(value)
+        End Function
+
+        ''' <summary>value as a number when it is one, else fallback (same as ToDouble).</summary>
+        Public Function ToDoubleOrDefault(ByVal value As Object, ByVal fallback As Double) As Double
+            Return ToDouble(value, fallback)
+        End Function
+
+        ''' <summary>value as a number when it is one, else fallback (same as ToDouble).</summary>
+        Public Function ToDoubleValue(ByVal value As Object, ByVal fallback As Double) As Double
+            Return ToDouble(value, fallback)
+        End Function
+
+        ''' <summary>value as a number when it is one, else fallback (same as ToDouble).</summary>
+        Public Function ToValidDouble(ByVal value As Object, ByVal fallback As Double) As Double
+            Return ToDouble(value, fallback)
+        End Function
+
+        ''' <summary>value as a number when it is one, else fallback (same as ToDouble).</summary>
+        Public Function QCShowNum(ByVal value As Object, ByVal fallback As Double) As Double
+            Return ToDouble(value, fallback)
+        End Function
+
+        ''' <summary>The leading number of a text (as Val reads it).</summary>
+        Public Function ParseLeadingNumber(ByVal text As Object) As Double
+            Return ParseIntegerPart(text)
+        End Function
+
+        ''' <summary>Natural log of a positive value; zero or less gives the missing marker.</summary>
+        Public Function LogValue(ByVal x As Double) As Double
+            Return SafeLog(x)
+        End Function
+
+        ''' <summary>Log of a positive x to the given base; zero or less gives the missing marker.</summary>
+        Public Function Lgb(ByVal x As Double, ByVal logBase As Double) As Double
+            If x <= 0 OrElse logBase <= 0 OrElse logBase = 1 Then Return Missing
+            Return Math.Log(x) / Math.Log(logBase)
+        End Function
+
+        ''' <summary>Log of a positive x to the given base (same as Lgb).</summary>
+        Public Function cLOGs(ByVal x As Double, ByVal logBase As Double) As Double
+            Return Lgb(x, logBase)
+        End Function
+
+        ''' <summary>A value on the base-10 log scale of an axis (same as Log10).</summary>
+        Public Function ToLogScale(ByVal x As Double) As Double
+            Return Log10(x)
+        End Function
+
+        ''' <summary>ln Γ(x).</summary>
+        Public Function gamln(ByVal x As Double) As Double
+            Return MathHelper2.LogGamma(x)
+        End Function
+
+        ''' <summary>Arccosine in radians; outside [-1, 1] gives the missing marker.</summary>
+        Public Function ArcCos(ByVal x As Double) As Double
+            If x < -1 OrElse x > 1 Then Return Missing
+            Return Math.Acos(x)
+        End Function
+
+        ''' <summary>The angle of the point (x, y) in radians, from y and x as Math.Atan2 takes them.</summary>
+        Public Function Atan2(ByVal y As Double, ByVal x As Double) As Double
+            Return Math.Atan2(y, x)
+        End Function
+
+        ''' <summary>The angle of the point (x, y) in radians (same as Atan2).</summary>
+        Public Function ArcTan2(ByVal y As Double, ByVal x As Double) As Double
+            Return Math.Atan2(y, x)
+        End Function
+
+#End Region
+
     End Module
 End Namespace

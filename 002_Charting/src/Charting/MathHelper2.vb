@@ -629,5 +629,169 @@ Namespace Charting
 
 #End Region
 
+#Region "More aliases and test distributions"
+
+        ''' <summary>Standard normal lower tail (same as NormalCdf).</summary>
+        Public Function ProbZ(ByVal z As Double) As Double
+            Return NormalCdf(z)
+        End Function
+
+        ''' <summary>Standard normal lower tail (same as NormalCdf).</summary>
+        Public Function Fmtzlong(ByVal z As Double) As Double
+            Return NormalCdf(z)
+        End Function
+
+        ''' <summary>Standard normal lower tail (same as NormalCdf); callers double the upper tail of |z|.</summary>
+        Public Function SquareRoot(ByVal z As Double) As Double
+            Return NormalCdf(z)
+        End Function
+
+        ''' <summary>Student t lower tail (same as TCdf).</summary>
+        Public Function StudentTCdf(ByVal t As Double, ByVal df As Double) As Double
+            Return TCdf(t, df)
+        End Function
+
+        ''' <summary>Student t lower tail (same as TCdf), used for the one-sided tests of an equivalence range.</summary>
+        Public Function TailProbability(ByVal t As Double, ByVal df As Double) As Double
+            Return TCdf(t, df)
+        End Function
+
+        ''' <summary>t quantile (same as InverseT); callers take Math.Abs for a critical value.</summary>
+        Public Function CriticalValue(ByVal p As Double, ByVal df As Double) As Double
+            Return InverseT(p, df)
+        End Function
+
+        ''' <summary>F lower tail (same as FProb).</summary>
+        Public Function FDistribution(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
+            Return FProb(f, df1, df2)
+        End Function
+
+        ''' <summary>F lower tail (same as FProb).</summary>
+        Public Function CumulativeF(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
+            Return FProb(f, df1, df2)
+        End Function
+
+        ''' <summary>F quantile (same as FInverse).</summary>
+        Public Function InverseFDistribution(ByVal p As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
+            Return FInverse(p, df1, df2)
+        End Function
+
+        ''' <summary>F quantile (same as FInverse).</summary>
+        Public Function InverseF(ByVal p As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
+            Return FInverse(p, df1, df2)
+        End Function
+
+        ''' <summary>
+        ''' Lower tail of Hotelling's T² for p variables and df error degrees of freedom, through
+        ''' F = (df - p + 1) T² / (p df) on p and df - p + 1 degrees of freedom.
+        ''' </summary>
+        Public Function PValue(ByVal t2 As Double, ByVal p As Double, ByVal df As Double) As Double
+            If df - p + 1 <= 0 OrElse p <= 0 Then Return 0
+            Return FProb((df - p + 1) * t2 / (p * df), p, df - p + 1)
+        End Function
+
+        ''' <summary>
+        ''' Exact probability of exactly r runs in a random arrangement of n1 items of one kind and
+        ''' n2 of the other (n = n1 + n2).
+        ''' </summary>
+        Public Function RunsProbability(ByVal n As Double, ByVal n1 As Double, ByVal n2 As Double, ByVal r As Double) As Double
+            If n1 <= 0 OrElse n2 <= 0 OrElse r < 2 Then Return 0
+            Dim logTotal As Double = LogChoose(n1 + n2, n1)
+            Dim k As Double
+            If r Mod 2 = 0 Then
+                k = r / 2
+                Return 2 * Math.Exp(LogChoose(n1 - 1, k - 1) + LogChoose(n2 - 1, k - 1) - logTotal)
+            Else
+                k = (r - 1) / 2
+                Return Math.Exp(LogChoose(n1 - 1, k) + LogChoose(n2 - 1, k - 1) - logTotal) + Math.Exp(LogChoose(n1 - 1, k - 1) + LogChoose(n2 - 1, k) - logTotal)
+            End If
+        End Function
+
+        ''' <summary>ln C(n, k); a k outside 0..n gives a log of zero (-1E300).</summary>
+        Private Function LogChoose(ByVal n As Double, ByVal k As Double) As Double
+            If k < 0 OrElse k > n OrElse n < 0 Then Return -1.0E+300
+            Return LogGamma(n + 1) - LogGamma(k + 1) - LogGamma(n - k + 1)
+        End Function
+
+        ''' <summary>
+        ''' P(R &lt;= r) for the number of runs up and down in a random ordering of n distinct
+        ''' values, from the count recursion R(n, r) = r R(n-1, r) + 2 R(n-1, r-1) + (n-r) R(n-1, r-2).
+        ''' </summary>
+        Public Function RunsUpDownCdf(ByVal n As Double, ByVal r As Double) As Double
+            Dim size As Integer = CInt(n)
+            If size < 2 Then Return 1
+            If r < 1 Then Return 0
+            If r >= size - 1 Then Return 1
+            ' Shares of the n! orderings, kept as probabilities to avoid overflow
+            Dim prev(size) As Double
+            prev(1) = 1.0
+            For m As Integer = 3 To size
+                Dim cur(size) As Double
+                For k As Integer = 1 To m - 1
+                    Dim v As Double = k * prev(k)
+                    If k >= 2 Then v += 2 * prev(k - 1)
+                    If k >= 3 Then v += (m - k) * prev(k - 2)
+                    cur(k) = v / m
+                Next
+                prev = cur
+            Next
+            Dim total As Double = 0
+            For k As Integer = 1 To Math.Min(CInt(Math.Floor(r)), size - 1)
+                total += prev(k)
+            Next
+            Return Math.Min(total, 1.0)
+        End Function
+
+#End Region
+
+#Region "Circular statistics"
+
+        ''' <summary>An angle in radians as degrees in [0, 360).</summary>
+        Public Function RadToDeg360(ByVal radians As Double) As Double
+            Dim degrees As Double = radians * 180.0 / Math.PI
+            degrees = degrees - 360.0 * Math.Floor(degrees / 360.0)
+            If degrees >= 360.0 Then degrees -= 360.0
+            Return degrees
+        End Function
+
+        ''' <summary>The modified Bessel function I_order(x) for order 0 or 1 (power series).</summary>
+        Public Function CondProb(ByVal order As Integer, ByVal x As Double) As Double
+            Dim half As Double = x / 2
+            Dim term As Double = If(order = 0, 1.0, half)
+            Dim sum As Double = term
+            For k As Integer = 1 To 1000
+                term *= half * half / (k * (k + order))
+                sum += term
+                If term < sum * 0.0000000000000001 Then Exit For
+            Next
+            Return sum
+        End Function
+
+        ''' <summary>
+        ''' Estimates of the von Mises concentration from the mean resultant length rbar of n
+        ''' angles: kappa solves I1(kappa)/I0(kappa) = rbar (Best and Fisher's approximation), and
+        ''' kappaHat is its small-sample correction.
+        ''' </summary>
+        Public Sub SumProd(ByVal n As Double, ByVal rbar As Double, ByRef kappa As Double, ByRef kappaHat As Double)
+            If rbar < 0.53 Then
+                kappa = 2 * rbar + rbar ^ 3 + 5 * rbar ^ 5 / 6
+            ElseIf rbar < 0.85 Then
+                kappa = -0.4 + 1.39 * rbar + 0.43 / (1 - rbar)
+            ElseIf rbar < 1 Then
+                kappa = 1 / (rbar ^ 3 - 4 * rbar ^ 2 + 3 * rbar)
+            Else
+                kappa = 0
+            End If
+            If n <= 0 Then
+                kappaHat = kappa
+            ElseIf kappa < 2 Then
+                kappaHat = Math.Max(kappa - 2 / (n * kappa), 0)
+            Else
+                kappaHat = (n - 1) ^ 3 * kappa / (n ^ 3 + n)
+            End If
+        End Sub
+
+#End Region
+
     End Module
 End Namespace
