@@ -50,4 +50,15 @@ Public Class MathHelperDistributionTests
         ' Two samples of 2: the two splits with full separation out of 6 give D = 1.
         Assert.Equal(1.0 / 3.0, MathHelper2.KolmogorovSmirnovProb(2, 2, 1.0), 10)
     End Sub
+
+    <Fact>
+    Public Sub ControlChartConstantsMatchTheTables()
+        Dim d2Table() As Double = Nothing, d3Table() As Double = Nothing
+        Assert.Equal(1.128, MathHelper2.GetD2(2, d2Table), 3)
+        Assert.Equal(2.326, MathHelper2.GetD2(5, d2Table), 3)
+        Assert.Equal(0.853, MathHelper2.GetD3(2, d3Table), 3)
+        Assert.Equal(0.864, MathHelper2.GetD3(5, d3Table), 3)
+        Assert.Equal(0.9400, MathHelper2.GetC4(5), 4)
+        Assert.Equal(0.3412, MathHelper2.GetF1(5, MathHelper2.GetC4(5)), 4)
+    End Sub
 End Class

@@ -676,6 +676,11 @@ Namespace Charting
             Return FInverse(p, df1, df2)
         End Function
 
+        ''' <summary>F lower tail (same as FProb).</summary>
+        Public Function Getf(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
+            Return FProb(f, df1, df2)
+        End Function
+
         ''' <summary>F quantile (same as FInverse).</summary>
         Public Function InverseF(ByVal p As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
             Return FInverse(p, df1, df2)
@@ -790,6 +795,584 @@ Namespace Charting
                 kappaHat = (n - 1) ^ 3 * kappa / (n ^ 3 + n)
             End If
         End Sub
+
+#End Region
+
+#Region "Control chart constants"
+
+        ' The control chart code computes the same four constants of the subgroup size n under many
+        ' names: d2 and d3 (mean and standard deviation of the range, each with a table the caller
+        ' keeps), c4 (mean of the standard deviation) and sqrt(1 - c4²) from a c4 already found.
+
+        Private ReadOnly RangeMoments As New Dictionary(Of Integer, Double())
+
+        ''' <summary>
+        ''' d2(n) or d3(n) of the range of n standard normal values, from P(R &gt; w) =
+        ''' 1 - n ∫ φ(x) [Φ(x + w) - Φ(x)]^(n-1) dx: d2 = ∫ P(R &gt; w) dw and
+        ''' E(R²) = ∫ 2w P(R &gt; w) dw. The table holds the constants already found, by n.
+        ''' </summary>
+        Private Function RangeConstant(ByVal n As Double, ByRef table() As Double, ByVal spread As Boolean) As Double
+            Dim size As Integer = CInt(Math.Round(n))
+            If size < 2 Then Return 0
+            If table Is Nothing OrElse table.Length <= size Then ReDim Preserve table(size)
+            If table(size) <> 0 Then Return table(size)
+            Dim moments() As Double = Nothing
+            SyncLock RangeMoments
+                If Not RangeMoments.TryGetValue(size, moments) Then
+                    moments = ComputeRangeMoments(size)
+                    RangeMoments(size) = moments
+                End If
+            End SyncLock
+            If spread Then
+                table(size) = Math.Sqrt(Math.Max(moments(1) - moments(0) * moments(0), 0))
+            Else
+                table(size) = moments(0)
+            End If
+            Return table(size)
+        End Function
+
+        Private Function ComputeRangeMoments(ByVal n As Integer) As Double()
+            ' One grid step for x and w, so that x + w falls on the grid of Φ values.
+            Const StepX As Double = 0.02
+            Const StepW As Double = StepX
+            Dim nx As Integer = CInt(16 / StepX)
+            Dim nw As Integer = CInt(12 / StepW)
+            Dim phi(nx + nw) As Double, dens(nx) As Double
+            For i As Integer = 0 To nx + nw
+                Dim x As Double = -8 + i * StepX
+                phi(i) = NormalCdf(x)
+                If i <= nx Then dens(i) = NormalDensity(x)
+            Next
+            Dim mean As Double = 0, second As Double = 0
+            For j As Integer = 0 To nw
+                Dim w As Double = j * StepW
+                Dim inner As Double = 0
+                For i As Integer = 0 To nx
+                    Dim v As Double = dens(i) * Math.Pow(Math.Max(phi(i + j) - phi(i), 0), n - 1)
+                    inner += SimpsonWeight(i, nx) * v
+                Next
+                Dim tail As Double = 1 - n * inner * StepX / 3
+                mean += SimpsonWeight(j, nw) * tail
+                second += SimpsonWeight(j, nw) * 2 * w * tail
+            Next
+            Return New Double() {mean * StepW / 3, second * StepW / 3}
+        End Function
+
+        Private Function SimpsonWeight(ByVal i As Integer, ByVal last As Integer) As Double
+            If i = 0 OrElse i = last Then Return 1
+            If i Mod 2 = 1 Then Return 4
+            Return 2
+        End Function
+
+        ''' <summary>c4(n) = sqrt(2 / (n - 1)) Γ(n / 2) / Γ((n - 1) / 2); 1 for n below 2.</summary>
+        Private Function C4Constant(ByVal n As Double) As Double
+            If n < 2 Then Return 1
+            Return Math.Sqrt(2 / (n - 1)) * Math.Exp(LogGamma(n / 2) - LogGamma((n - 1) / 2))
+        End Function
+
+        Private Function SdOfStdDev(ByVal c4 As Double) As Double
+            Return Math.Sqrt(Math.Max(1 - c4 * c4, 0))
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function CalculateMeanFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function LookupTableValue2(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function A2Factor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function AnnXSigmaSecondary(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function InterceptFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function GetRangeFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function LookupDivisor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function LookupDivisorFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function GetD2(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function GetD2Factor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function D2Factor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function ComputeD2(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function GetUpperFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function LookupValueFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function GetSigmaFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function RangeSpreadFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function LookupSeriesFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function d25(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function CalculateD3Factor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function LookupTableValue(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function D3Factor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function AnnXSigmaPrimary(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function BetaFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function LookupSigmaFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function GetD3Factor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function LookupCoefficient(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function LookupSigmaLimitFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function GetD3(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function ComputeD3(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function GetLowerFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function LookupSampleFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function Getb2(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function GetSampleSigmaFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function RangeCenterFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function LookupCountFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function d4(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function LookupFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function d3(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function GetC2(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function D3Rout(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function D3Constant(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function d3Compute(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function GetD3Constant(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function CalculateD2Factor(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function ComputeF1Factor(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function ComputeFactor(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function D2Factor(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function QCFirstStageGSigma(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function SigmaFactor(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function GetBiasFactor(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function D2Constant(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function C4Factor(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function EstimateSigmaFactor(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function GetC4(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function GetC4Factor(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function ComputeC4(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function ComputeBias(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function GetCountFactor(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function d5(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function AdjustCount(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function f1mu(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function ComputeOrigin(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function ComputeOffset(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function GetDeviationFactor(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function cdf_chisq(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function SigmaArgument(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function UnbiasingConstant(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function ComputeGroupSigma(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function SigmaCenterFactor(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function DegreesOfFreedom(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function NormalizeCount(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function GetRangeFactor(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function CalculateF1Factor(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function LookupScaledFactor(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function ComputeFactor2(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function F1Factor(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function AnnSSigmaPrimary(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function SecondarySigmaFactor(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function GetF1Factor(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function MeanConstant(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function ComputeRangeSigmaFactor(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function GetMeanConstant(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function GetFirstMeanConstant(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function GetF1(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function MeanFactor(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function ComputeF1(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function ComputeDenominator(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function GetSigmaFactor(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function d39(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function SigmaFactor(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function f1(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function ComputeUpperFactor(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function GetA3(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function GetRangeDeviationFactor(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function cdf_chisqinv(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function F1Constant(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function ComputeAverageLength(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function SigmaSpreadFactor(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function F1Rout(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function GetF1Constant(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
 
 #End Region
 
