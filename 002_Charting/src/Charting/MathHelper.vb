@@ -495,5 +495,50 @@ Namespace Charting
 
 #End Region
 
+#Region "Further forms"
+
+        ''' <summary>a + b; a missing a stays missing (same as Shift).</summary>
+        Public Function AddValues(ByVal a As Double, ByVal b As Double) As Double
+            Return Shift(a, b)
+        End Function
+
+        ''' <summary>Widens [low, high] to take in value (same as UpdateRange).</summary>
+        Public Sub MinMax(ByVal value As Double, ByRef low As Double, ByRef high As Double)
+            UpdateRange(value, low, high)
+        End Sub
+
+        ''' <summary>Widens [low, high] to take in value (same as UpdateRange).</summary>
+        Public Sub CompareLess(ByVal value As Double, ByRef low As Double, ByRef high As Double)
+            UpdateRange(value, low, high)
+        End Sub
+
+        ''' <summary>Widens [low, high] to take in value (same as UpdateRange).</summary>
+        Public Sub Update(ByVal value As Double, ByRef low As Double, ByRef high As Double)
+            UpdateRange(value, low, high)
+        End Sub
+
+        ''' <summary>An index 1, 2, ... wrapped into 1..size, so that colours repeat after size groups.</summary>
+        Public Function WrapIndex(ByVal index As Integer, ByVal size As Integer) As Integer
+            If size <= 0 Then Return index
+            Return ((index - 1) Mod size + size) Mod size + 1
+        End Function
+
+        ''' <summary>The size of the number a cell holds (see ReadDouble).</summary>
+        Public Function ReadPositiveDouble(ByVal value As Object) As Double
+            Return Math.Abs(ReadDouble(value))
+        End Function
+
+        ''' <summary>Transforms by kind: 4 is the inverse hyperbolic sine, used to stabilize a mean resultant length.</summary>
+        Public Function Phi(ByVal kind As Integer, ByVal x As Double) As Double
+            Select Case kind
+                Case 4
+                    Return Math.Log(x + Math.Sqrt(x * x + 1))
+                Case Else
+                    Return x
+            End Select
+        End Function
+
+#End Region
+
     End Module
 End Namespace
