@@ -701,21 +701,15 @@ Namespace Charting
         ''' </summary>
         Public Function RunsProbability(ByVal n As Double, ByVal n1 As Double, ByVal n2 As Double, ByVal r As Double) As Double
             If n1 <= 0 OrElse n2 <= 0 OrElse r < 2 Then Return 0
-            Dim logTotal As Double = LogChoose(n1 + n2, n1)
+            Dim logTotal As Double = TableUtil.LogChoose(n1 + n2, n1)
             Dim k As Double
             If r Mod 2 = 0 Then
                 k = r / 2
-                Return 2 * Math.Exp(LogChoose(n1 - 1, k - 1) + LogChoose(n2 - 1, k - 1) - logTotal)
+                Return 2 * Math.Exp(TableUtil.LogChoose(n1 - 1, k - 1) + TableUtil.LogChoose(n2 - 1, k - 1) - logTotal)
             Else
                 k = (r - 1) / 2
-                Return Math.Exp(LogChoose(n1 - 1, k) + LogChoose(n2 - 1, k - 1) - logTotal) + Math.Exp(LogChoose(n1 - 1, k - 1) + LogChoose(n2 - 1, k) - logTotal)
+                Return Math.Exp(TableUtil.LogChoose(n1 - 1, k) + TableUtil.LogChoose(n2 - 1, k - 1) - logTotal) + Math.Exp(TableUtil.LogChoose(n1 - 1, k - 1) + TableUtil.LogChoose(n2 - 1, k) - logTotal)
             End If
-        End Function
-
-        ''' <summary>ln C(n, k); a k outside 0..n gives a log of zero (-1E300).</summary>
-        Private Function LogChoose(ByVal n As Double, ByVal k As Double) As Double
-            If k < 0 OrElse k > n OrElse n < 0 Then Return -1.0E+300
-            Return LogGamma(n + 1) - LogGamma(k + 1) - LogGamma(n - k + 1)
         End Function
 
         ''' <summary>

@@ -18,6 +18,27 @@ Namespace Charting
             Return NextDouble()
         End Function
 
+        ''' <summary>Next uniform number in [0, 1) (same as NextDouble).</summary>
+        Public Function NextValue() As Double
+            Return NextDouble()
+        End Function
+
+        ''' <summary>Next uniform number in [0, 1) (same as NextDouble).</summary>
+        Public Function RndUniform() As Double
+            Return NextDouble()
+        End Function
+
+        ''' <summary>Next uniform number in [0, 1) as a Single.</summary>
+        Public Function NextSingle() As Single
+            Return Rnd()
+        End Function
+
+        ''' <summary>Starts a repeatable sequence from seed (see SetSeed).</summary>
+        Public Sub Seed(ByVal value As Double)
+            Rnd(-1)
+            Randomize(value)
+        End Sub
+
         ''' <summary>
         ''' Starts the sequence. A seed of 0 starts from the clock and hands the seed it used back
         ''' through usedSeed; any other seed gives a repeatable sequence.
