@@ -127,8 +127,8 @@ namespace Extreme
                 return;
             }
             // Get machine constants.
-            safeMinimum = RQ.O('S');
-            precision = RQ.O('P');
+            safeMinimum = RQ.DLAMCH('S');
+            precision = RQ.DLAMCH('P');
             smallNumber = safeMinimum / precision;
             bigNumber = 1 / smallNumber;
             minScale = Math.Sqrt(smallNumber);
@@ -241,7 +241,7 @@ namespace Extreme
             int leadingDimension = matrix.LeadingDimension;
             // The absolute-value delegate is created once and cached in a shared field.
             if (ahc == null)
-                ahc = new Func<DoubleComplex, double>(SB);
+                ahc = new Func<DoubleComplex, double>(Cabs1);
             Func<DoubleComplex, double> abs1 = ahc;
             //
             // Test the input parameters.
@@ -296,7 +296,7 @@ namespace Extreme
             //
             //     Estimate the 1-norm of the inverse.
             //
-            safeMinimum = RQ.O('S');
+            safeMinimum = RQ.DLAMCH('S');
             estimateStep = 0;
             normType = MatrixNorm.OneNorm;
             while (true)
@@ -304,7 +304,7 @@ namespace Extreme
                 // Reverse-communication estimator: each call sets estimateStep to request another
                 // solve on work, and 0 means inverseNorm is final. The work entries from order
                 // onward are its private scratch and must not be touched by the solves.
-                RQ.O(order, work.From(order), work, ref inverseNorm, ref estimateStep, estimateState);
+                RQ.ZLACN2(order, work.From(order), work, ref inverseNorm, ref estimateStep, estimateState);
                 if (estimateStep == 0)
                     break;
                 // Each pass solves with A = U'*U (or L*L') by two scaled triangular solves, so
@@ -350,7 +350,7 @@ namespace Extreme
                     {
                         return;
                     }
-                    RQ.O(order, scale, work);
+                    RQ.ZDRSCL(order, scale, work);
                 }
             }
             //

@@ -123,12 +123,28 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </summary>
         public override void CloneData()
         {
-            var copy = new Array2D<T>(RowCount, ColumnCount);
+            CloneData(MatrixElementOrder.ColumnMajor);
+        }
+
+        /// <summary>
+        /// Copies the elements to a new array of exactly RowCount by ColumnCount elements in the
+        /// given order.
+        /// </summary>
+        public void CloneData(MatrixElementOrder order)
+        {
+            int rows = order == MatrixElementOrder.RowMajor ? ColumnCount : RowCount;
+            int columns = order == MatrixElementOrder.RowMajor ? RowCount : ColumnCount;
+            var copy = new Array2D<T>(rows, columns);
             for (int j = 0; j < ColumnCount; j++)
                 for (int i = 0; i < RowCount; i++)
-                    copy[i, j] = GetValue(i, j);
+                {
+                    if (order == MatrixElementOrder.RowMajor)
+                        copy[j, i] = GetValue(i, j);
+                    else
+                        copy[i, j] = GetValue(i, j);
+                }
             storage = copy;
-            elementOrder = MatrixElementOrder.ColumnMajor;
+            elementOrder = order;
             Attributes = Attributes | ArrayAttributes.Default;
         }
 
@@ -178,6 +194,89 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 }
             return this;
         }
+
+        /// <summary>
+        /// The elements in column-major order for a routine that works on them in place; a
+        /// row-major matrix is first stored in column-major order. Hand the array back with
+        /// <see cref="SetRawStorage"/>.
+        /// </summary>
+        internal Array2D<T> GetRawStorage()
+        {
+            if (elementOrder == MatrixElementOrder.RowMajor)
+                CloneData();
+            return storage;
+        }
+
+        /// <summary>
+        /// Makes <paramref name="values"/> the column-major storage of the matrix.
+        /// </summary>
+        internal void SetRawStorage(Array2D<T> values)
+        {
+            storage = values;
+            elementOrder = MatrixElementOrder.ColumnMajor;
+        }
+
+        /// <summary>The same as <see cref="GetRawStorage"/>.</summary>
+        internal new Array2D<T> YF()
+        {
+            return GetRawStorage();
+        }
+
+        /// <summary>The same as <see cref="SetRawStorage"/>.</summary>
+        internal void YF(Array2D<T> values)
+        {
+            SetRawStorage(values);
+        }
+
+        #region Decompositions
+
+        public override LUDecomposition<T> GetLUDecomposition(bool overwriteMatrix)
+        {
+            return DecompositionFactory<T>.Instance.CreateLU(this, overwriteMatrix);
+        }
+
+        /// <summary>
+        /// The Cholesky decomposition of the lower triangle; the matrix must be symmetric.
+        /// </summary>
+        public override CholeskyDecomposition<T> GetCholeskyDecomposition(bool overwriteMatrix)
+        {
+            if (!IsSymmetrical)
+                throw new InvalidOperationException();
+            var raw = overwriteMatrix ? GetRawStorage() : ToDenseMatrix().storage;
+            var symmetric = new SymmetricMatrix<T>(RowCount, raw.Values, MatrixTriangle.Lower, raw.Offset, raw.LeadingDimension, true);
+            return DecompositionFactory<T>.Instance.CreateCholesky(symmetric, true);
+        }
+
+        public override IndefiniteDecomposition<T> GetSymmetricIndefiniteDecomposition(bool overwriteMatrix)
+        {
+            if (!IsSymmetrical)
+                throw new InvalidOperationException();
+            return DecompositionFactory<T>.Instance.CreateSymmetricIndefinite(this, overwriteMatrix);
+        }
+
+        public override IndefiniteDecomposition<T> GetHermitianIndefiniteDecomposition(bool overwriteMatrix)
+        {
+            if (!IsHermitian)
+                throw new InvalidOperationException();
+            return DecompositionFactory<T>.Instance.CreateHermitianIndefinite(this, overwriteMatrix);
+        }
+
+        public override QRDecomposition<T> GetQRDecomposition(bool overwriteMatrix)
+        {
+            return DecompositionFactory<T>.Instance.CreateQR(this, overwriteMatrix);
+        }
+
+        public override SingularValueDecomposition<T> GetSingularValueDecomposition(SingularValueDecompositionFactors requestedFactors, bool overwriteMatrix)
+        {
+            return DecompositionFactory<T>.Instance.CreateSingularValue(this, requestedFactors, overwriteMatrix);
+        }
+
+        public override EigenvalueDecomposition<T> GetEigenvalueDecomposition(bool overwriteMatrix)
+        {
+            return DecompositionFactory<T>.Instance.CreateEigenvalue(this, overwriteMatrix);
+        }
+
+        #endregion
 
         public override void GetObjectData(SerializationInfo info, StreamingContext context)
         {

@@ -17,7 +17,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
     /// </summary>
     /// <typeparam name="T">The numeric type of the vector components.</typeparam>
     [Serializable]
-    public class DenseVector<T> : Vector<T>, IEnumerable<T>, System.Collections.IEnumerable, ICloneable, ISerializable
+    public partial class DenseVector<T> : Vector<T>, IEnumerable<T>, System.Collections.IEnumerable, ICloneable, ISerializable
     {
         /// <summary>
         /// The components live in storage.Values at storage.Offset + i * storage.Stride for i in
@@ -1836,7 +1836,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // zeros (but no other values).
             CoreImplementations<T>.LinearAlgebra.MultiplyAndAddInPlace(
                 op, m_rows, m_columns, Operations<T>.One, matrix.Storage, vector.Storage, Operations<T>.Zero,
-                destination);
+                new ArraySlice<T>(destination));
 
             // destination is used directly as the new vector's storage without another copy.
             return Vector<T>.Create(destination, true);
