@@ -1394,5 +1394,72 @@ Namespace Charting
 
 #End Region
 
+#Region "Uniformity tests on the circle and order-statistic limits"
+
+        ''' <summary>
+        ''' Upper tail P(V &gt; v) of Kuiper's statistic in Stephens' modified form,
+        ''' 2 Σ (4j²v² - 1) exp(-2j²v²).
+        ''' </summary>
+        Public Function ProbHod(ByVal v As Double) As Double
+            If v <= 0.4 Then Return 1
+            Dim sum As Double = 0
+            For j As Integer = 1 To 100
+                Dim term As Double = (4 * j * j * v * v - 1) * Math.Exp(-2 * j * j * v * v)
+                sum += term
+                If Math.Abs(term) < 0.000000000001 Then Exit For
+            Next
+            Return Math.Max(0, Math.Min(1, 2 * sum))
+        End Function
+
+        ''' <summary>
+        ''' Upper tail P(U² &gt; u) of Watson's statistic in Stephens' modified form,
+        ''' 2 Σ (-1)^(j-1) exp(-2j²π²u).
+        ''' </summary>
+        Public Function ProbW2(ByVal u As Double) As Double
+            If u <= 0.01 Then Return 1
+            Dim sum As Double = 0
+            For j As Integer = 1 To 100
+                Dim term As Double = Math.Exp(-2 * j * j * Math.PI * Math.PI * u)
+                sum += If(j Mod 2 = 1, term, -term)
+                If term < 0.000000000001 Then Exit For
+            Next
+            Return Math.Max(0, Math.Min(1, 2 * sum))
+        End Function
+
+        ''' <summary>
+        ''' Distribution-free confidence limits for the p quantile of n sorted values: the ranks
+        ''' lowerRank and upperRank of the order statistics with P(X &lt; lowerRank) and
+        ''' P(X &gt;= upperRank) each at most alpha / 2 for X ~ Binomial(n, p); lowerTail is the
+        ''' first of these. A rank that no order statistic meets is 0. An alpha outside (0, 1) (the
+        ''' callers pass one not yet set) is taken as 0.05 and handed back.
+        ''' </summary>
+        Public Sub ComputeMedianLimits(ByVal n As Double, ByVal p As Double, ByRef alpha As Double, ByRef lowerRank As Double, ByRef upperRank As Double, ByRef lowerTail As Double)
+            If alpha <= 0 OrElse alpha >= 1 Then alpha = 0.05
+            Dim size As Integer = CInt(n)
+            lowerRank = 0
+            upperRank = 0
+            lowerTail = 0
+            If size <= 0 Then Return
+            Dim cum(size) As Double
+            Dim running As Double = 0
+            For k As Integer = 0 To size
+                running += Math.Exp(TableUtil.LogChoose(size, k) + k * Math.Log(p) + (size - k) * Math.Log(1 - p))
+                cum(k) = running
+            Next
+            For r As Integer = 1 To size
+                If cum(r - 1) > alpha / 2 Then Exit For
+                lowerRank = r
+                lowerTail = cum(r - 1)
+            Next
+            For s As Integer = 1 To size
+                If 1 - cum(s - 1) <= alpha / 2 Then
+                    upperRank = s
+                    Exit For
+                End If
+            Next
+        End Sub
+
+#End Region
+
     End Module
 End Namespace
