@@ -59,7 +59,7 @@ Partial Module AgreementStatistics
             result.ZValue = 0
         End If
 
-        result.LowerProbability = StatisticsHelper.NormalCdf(result.ZValue)
+        result.LowerProbability = MathHelper2.NormalCdf(result.ZValue)
         result.UpperProbability = 1 - result.LowerProbability
 
         ' A Z of 0 doubles 0.5 to exactly 1; this probability is not capped.
@@ -167,7 +167,7 @@ Partial Module AgreementStatistics
             result.ZValue = 0
         End If
 
-        result.LowerProbability = StatisticsHelper.NormalCdf(result.ZValue)
+        result.LowerProbability = MathHelper2.NormalCdf(result.ZValue)
         result.UpperProbability = 1 - result.LowerProbability
 
         If result.Statistic >= 0 Then
@@ -246,7 +246,7 @@ Partial Module AgreementStatistics
                 table.ChiSquare = table.ChiSquare + (Math.Abs(table.Cell22 - expectedD) - 0.5) ^ 2 / expectedD
             End If
 
-            table.ChiSquareProbability = 1 - StatisticsHelper.ChiSquareCdf(table.ChiSquare, 1)
+            table.ChiSquareProbability = 1 - MathHelper2.ChiSquareCdf(table.ChiSquare, 1)
             table.ErrorCode = 0
 
             '   Phi coefficient
@@ -560,8 +560,8 @@ Partial Module AgreementStatistics
                 alpha = 1 - confidence / 100.0#
 
                 '   Compute the confidence limits of kappa 
-                Me.LowerBound = MathHelper.ScaleValue(Kappa - StandardError * Math.Abs(StatisticsHelper.InverseNormal(alpha / 2.0#)), -1.0#)
-                Me.UpperBound = MathHelper.Minimum(Kappa + StandardError * Math.Abs(StatisticsHelper.InverseNormal(alpha / 2.0#)), 1.0#)
+                Me.LowerBound = MathHelper.ScaleValue(Kappa - StandardError * Math.Abs(MathHelper2.InverseNormal(alpha / 2.0#)), -1.0#)
+                Me.UpperBound = MathHelper.Minimum(Kappa + StandardError * Math.Abs(MathHelper2.InverseNormal(alpha / 2.0#)), 1.0#)
 
 
                 '   Compute the standard error if marginals are fixed
@@ -590,7 +590,7 @@ Partial Module AgreementStatistics
 
                     If ConditionalStandardError > 0 Then
                         ZScore = Kappa / ConditionalStandardError
-                        PValue = 1 - StatisticsHelper.NormalCdf(ZScore)
+                        PValue = 1 - MathHelper2.NormalCdf(ZScore)
                         ' For negative kappa the one-sided probability exceeds 0.5, so the doubled
                         ' value is capped at 1.
                         CriticalValue = MathHelper.Minimum(1.0#, 2.0# * PValue)

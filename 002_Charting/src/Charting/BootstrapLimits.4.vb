@@ -65,8 +65,8 @@ Partial Module BootstrapLimits
 
             ' TprobUpper is taken as 1 - TprobLower, so tprob is used as a lower-tail probability.
             ' The two-sided p doubles the tail beyond -|t|.
-            OutputInfo.Equal.TprobBoth = StatisticsHelper.tprob(-Math.Abs(OutputInfo.Equal.TValue), OutputInfo.Equal.df) * 2.0#
-            OutputInfo.Equal.TprobLower = StatisticsHelper.tprob(OutputInfo.Equal.TValue, OutputInfo.Equal.df)
+            OutputInfo.Equal.TprobBoth = MathHelper2.tprob(-Math.Abs(OutputInfo.Equal.TValue), OutputInfo.Equal.df) * 2.0#
+            OutputInfo.Equal.TprobLower = MathHelper2.tprob(OutputInfo.Equal.TValue, OutputInfo.Equal.df)
             OutputInfo.Equal.TprobUpper = 1.0# - OutputInfo.Equal.TprobLower
 
             ' TailType 0 splits Alpha over two tails, as in tinv(0.025) for Alpha 0.05. Any other
@@ -74,27 +74,27 @@ Partial Module BootstrapLimits
             ' makes the multiplier positive whatever sign tinv returns.
             Select Case TailType
                 Case 0
-                    OutputInfo.Equal.TAlpha = Math.Abs(StatisticsHelper.tinv(Alpha / 2.0#, OutputInfo.Equal.df))
+                    OutputInfo.Equal.TAlpha = Math.Abs(MathHelper2.tinv(Alpha / 2.0#, OutputInfo.Equal.df))
                     OutputInfo.Equal.UCL = OutputInfo.Equal.Diff + OutputInfo.Equal.TAlpha * OutputInfo.Equal.SE
                     OutputInfo.Equal.LCL = OutputInfo.Equal.Diff - OutputInfo.Equal.TAlpha * OutputInfo.Equal.SE
                 Case 1
-                    OutputInfo.Equal.TAlpha = Math.Abs(StatisticsHelper.tinv(Alpha, OutputInfo.Equal.df))
+                    OutputInfo.Equal.TAlpha = Math.Abs(MathHelper2.tinv(Alpha, OutputInfo.Equal.df))
                     OutputInfo.Equal.UCL = OutputInfo.Equal.Diff + OutputInfo.Equal.TAlpha * OutputInfo.Equal.SE
                     OutputInfo.Equal.LCL = OutputInfo.Equal.Diff - OutputInfo.Equal.TAlpha * OutputInfo.Equal.SE
                 Case Else
-                    OutputInfo.Equal.TAlpha = Math.Abs(StatisticsHelper.tinv(Alpha, OutputInfo.Equal.df))
+                    OutputInfo.Equal.TAlpha = Math.Abs(MathHelper2.tinv(Alpha, OutputInfo.Equal.df))
                     OutputInfo.Equal.UCL = OutputInfo.Equal.Diff + OutputInfo.Equal.TAlpha * OutputInfo.Equal.SE
                     OutputInfo.Equal.LCL = OutputInfo.Equal.Diff - OutputInfo.Equal.TAlpha * OutputInfo.Equal.SE
             End Select
 
             ' Powers use the observed TValue at fixed levels 0.05 and 0.01, not Alpha. The first
             ' argument 0, 1 or 2 fills Both, Lower and Upper in that order.
-            OutputInfo.Equal.Power05.Both = StatisticsHelper.Equal2Pow(0, OutputInfo.Equal.TValue, OutputInfo.Equal.df, 0.05)
-            OutputInfo.Equal.Power05.Lower = StatisticsHelper.Equal2Pow(1, OutputInfo.Equal.TValue, OutputInfo.Equal.df, 0.05)
-            OutputInfo.Equal.Power05.Upper = StatisticsHelper.Equal2Pow(2, OutputInfo.Equal.TValue, OutputInfo.Equal.df, 0.05)
-            OutputInfo.Equal.Power01.Both = StatisticsHelper.Equal2Pow(0, OutputInfo.Equal.TValue, OutputInfo.Equal.df, 0.01)
-            OutputInfo.Equal.Power01.Lower = StatisticsHelper.Equal2Pow(1, OutputInfo.Equal.TValue, OutputInfo.Equal.df, 0.01)
-            OutputInfo.Equal.Power01.Upper = StatisticsHelper.Equal2Pow(2, OutputInfo.Equal.TValue, OutputInfo.Equal.df, 0.01)
+            OutputInfo.Equal.Power05.Both = MathHelper2.Equal2Pow(0, OutputInfo.Equal.TValue, OutputInfo.Equal.df, 0.05)
+            OutputInfo.Equal.Power05.Lower = MathHelper2.Equal2Pow(1, OutputInfo.Equal.TValue, OutputInfo.Equal.df, 0.05)
+            OutputInfo.Equal.Power05.Upper = MathHelper2.Equal2Pow(2, OutputInfo.Equal.TValue, OutputInfo.Equal.df, 0.05)
+            OutputInfo.Equal.Power01.Both = MathHelper2.Equal2Pow(0, OutputInfo.Equal.TValue, OutputInfo.Equal.df, 0.01)
+            OutputInfo.Equal.Power01.Lower = MathHelper2.Equal2Pow(1, OutputInfo.Equal.TValue, OutputInfo.Equal.df, 0.01)
+            OutputInfo.Equal.Power01.Upper = MathHelper2.Equal2Pow(2, OutputInfo.Equal.TValue, OutputInfo.Equal.df, 0.01)
         End If
         '-----Compute a Z-Value Assuming Known Population Values -----
         If DataSet1.N > 1.0# And DataSet2.N > 1.0# And Std1 > 0.0# And Std2 > 0.0# Then
@@ -104,22 +104,22 @@ Partial Module BootstrapLimits
 
             If OutputInfo.Z.SE > 0.0# Then
                 OutputInfo.Z.TValue = (OutputInfo.Z.Diff - OutputInfo.Z.HypoValue) / OutputInfo.Z.SE
-                OutputInfo.Z.TprobBoth = StatisticsHelper.zprob(-Math.Abs(OutputInfo.Z.TValue)) * 2.0#
-                OutputInfo.Z.TprobLower = StatisticsHelper.zprob(OutputInfo.Z.TValue)
+                OutputInfo.Z.TprobBoth = MathHelper2.zprob(-Math.Abs(OutputInfo.Z.TValue)) * 2.0#
+                OutputInfo.Z.TprobLower = MathHelper2.zprob(OutputInfo.Z.TValue)
                 OutputInfo.Z.TprobUpper = 1.0# - OutputInfo.Z.TprobLower
 
                 Select Case TailType
                     Case 0
-                        OutputInfo.Z.TAlpha = Math.Abs(StatisticsHelper.InverseNormal(Alpha / 2.0#))
+                        OutputInfo.Z.TAlpha = Math.Abs(MathHelper2.InverseNormal(Alpha / 2.0#))
                         OutputInfo.Z.UCL = OutputInfo.Z.Diff + OutputInfo.Z.TAlpha * OutputInfo.Z.SE
                         OutputInfo.Z.LCL = OutputInfo.Z.Diff - OutputInfo.Z.TAlpha * OutputInfo.Z.SE
 
                     Case 1
-                        OutputInfo.Z.TAlpha = Math.Abs(StatisticsHelper.InverseNormal(Alpha))
+                        OutputInfo.Z.TAlpha = Math.Abs(MathHelper2.InverseNormal(Alpha))
                         OutputInfo.Z.UCL = OutputInfo.Z.Diff + OutputInfo.Z.TAlpha * OutputInfo.Z.SE
                         OutputInfo.Z.LCL = OutputInfo.Z.Diff - OutputInfo.Z.TAlpha * OutputInfo.Z.SE
                     Case Else
-                        OutputInfo.Z.TAlpha = Math.Abs(StatisticsHelper.InverseNormal(Alpha))
+                        OutputInfo.Z.TAlpha = Math.Abs(MathHelper2.InverseNormal(Alpha))
                         OutputInfo.Z.UCL = OutputInfo.Z.Diff + OutputInfo.Z.TAlpha * OutputInfo.Z.SE
                         OutputInfo.Z.LCL = OutputInfo.Z.Diff - OutputInfo.Z.TAlpha * OutputInfo.Z.SE
                 End Select
@@ -146,30 +146,30 @@ Partial Module BootstrapLimits
                 ' tinv must accept non-integer df.
                 OutputInfo.Unequal.df = vart * vart / (StdDev1Sq + StdDev2Sq)
                 OutputInfo.Unequal.TValue = (OutputInfo.Unequal.Diff - OutputInfo.Unequal.HypoValue) / OutputInfo.Unequal.SE
-                OutputInfo.Unequal.TprobBoth = StatisticsHelper.tprob(-Math.Abs(OutputInfo.Unequal.TValue), OutputInfo.Unequal.df) * 2.0#
-                OutputInfo.Unequal.TprobLower = StatisticsHelper.tprob(OutputInfo.Unequal.TValue, OutputInfo.Unequal.df)
+                OutputInfo.Unequal.TprobBoth = MathHelper2.tprob(-Math.Abs(OutputInfo.Unequal.TValue), OutputInfo.Unequal.df) * 2.0#
+                OutputInfo.Unequal.TprobLower = MathHelper2.tprob(OutputInfo.Unequal.TValue, OutputInfo.Unequal.df)
                 OutputInfo.Unequal.TprobUpper = 1.0# - OutputInfo.Unequal.TprobLower
 
                 Select Case TailType
                     Case 0
-                        OutputInfo.Unequal.TAlpha = Math.Abs(StatisticsHelper.tinv(Alpha / 2.0#, OutputInfo.Unequal.df))
+                        OutputInfo.Unequal.TAlpha = Math.Abs(MathHelper2.tinv(Alpha / 2.0#, OutputInfo.Unequal.df))
                         OutputInfo.Unequal.UCL = OutputInfo.Unequal.Diff + OutputInfo.Unequal.TAlpha * OutputInfo.Unequal.SE
                         OutputInfo.Unequal.LCL = OutputInfo.Unequal.Diff - OutputInfo.Unequal.TAlpha * OutputInfo.Unequal.SE
                     Case 1
-                        OutputInfo.Unequal.TAlpha = Math.Abs(StatisticsHelper.tinv(Alpha, OutputInfo.Unequal.df))
+                        OutputInfo.Unequal.TAlpha = Math.Abs(MathHelper2.tinv(Alpha, OutputInfo.Unequal.df))
                         OutputInfo.Unequal.UCL = OutputInfo.Unequal.Diff + OutputInfo.Unequal.TAlpha * OutputInfo.Unequal.SE
                         OutputInfo.Unequal.LCL = OutputInfo.Unequal.Diff - OutputInfo.Unequal.TAlpha * OutputInfo.Unequal.SE
                     Case Else
-                        OutputInfo.Unequal.TAlpha = Math.Abs(StatisticsHelper.tinv(Alpha, OutputInfo.Unequal.df))
+                        OutputInfo.Unequal.TAlpha = Math.Abs(MathHelper2.tinv(Alpha, OutputInfo.Unequal.df))
                         OutputInfo.Unequal.UCL = OutputInfo.Unequal.Diff + OutputInfo.Unequal.TAlpha * OutputInfo.Unequal.SE
                         OutputInfo.Unequal.LCL = OutputInfo.Unequal.Diff - OutputInfo.Unequal.TAlpha * OutputInfo.Unequal.SE
                 End Select
-                OutputInfo.Unequal.Power05.Both = StatisticsHelper.Equal2Pow(0, OutputInfo.Unequal.TValue, OutputInfo.Unequal.df, 0.05)
-                OutputInfo.Unequal.Power05.Lower = StatisticsHelper.Equal2Pow(1, OutputInfo.Unequal.TValue, OutputInfo.Unequal.df, 0.05)
-                OutputInfo.Unequal.Power05.Upper = StatisticsHelper.Equal2Pow(2, OutputInfo.Unequal.TValue, OutputInfo.Unequal.df, 0.05)
-                OutputInfo.Unequal.Power01.Both = StatisticsHelper.Equal2Pow(0, OutputInfo.Unequal.TValue, OutputInfo.Unequal.df, 0.01)
-                OutputInfo.Unequal.Power01.Lower = StatisticsHelper.Equal2Pow(1, OutputInfo.Unequal.TValue, OutputInfo.Unequal.df, 0.01)
-                OutputInfo.Unequal.Power01.Upper = StatisticsHelper.Equal2Pow(2, OutputInfo.Unequal.TValue, OutputInfo.Unequal.df, 0.01)
+                OutputInfo.Unequal.Power05.Both = MathHelper2.Equal2Pow(0, OutputInfo.Unequal.TValue, OutputInfo.Unequal.df, 0.05)
+                OutputInfo.Unequal.Power05.Lower = MathHelper2.Equal2Pow(1, OutputInfo.Unequal.TValue, OutputInfo.Unequal.df, 0.05)
+                OutputInfo.Unequal.Power05.Upper = MathHelper2.Equal2Pow(2, OutputInfo.Unequal.TValue, OutputInfo.Unequal.df, 0.05)
+                OutputInfo.Unequal.Power01.Both = MathHelper2.Equal2Pow(0, OutputInfo.Unequal.TValue, OutputInfo.Unequal.df, 0.01)
+                OutputInfo.Unequal.Power01.Lower = MathHelper2.Equal2Pow(1, OutputInfo.Unequal.TValue, OutputInfo.Unequal.df, 0.01)
+                OutputInfo.Unequal.Power01.Upper = MathHelper2.Equal2Pow(2, OutputInfo.Unequal.TValue, OutputInfo.Unequal.df, 0.01)
             End If
         End If
         '-----Run the variance Test -----
@@ -199,7 +199,7 @@ Partial Module BootstrapLimits
 
             ' This gives 2*(1 - fprob) and is capped at 1, since a ratio near 1 can make the
             ' expression exceed 1.
-            OutputInfo.FProb = 2.0# - 2.0# * StatisticsHelper.fprob(OutputInfo.FRatio, df1, df2)
+            OutputInfo.FProb = 2.0# - 2.0# * MathHelper2.fprob(OutputInfo.FRatio, df1, df2)
             If OutputInfo.FProb > 1.0# Then
                 OutputInfo.FProb = 1.0#
             End If

@@ -91,17 +91,17 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                     ' bounds from _deviationArray(_bucket - 1) and _deviationArray(_bucket).
                     If _bucket = 2 Then
                         _binBoundary = -2.5 * _chartParams.Sigma(_segmentIndex) + _chartParams.Mean(_segmentIndex)
-                        _meanShift = StatisticsHelper.NormalCdf(-2.5)
+                        _meanShift = MathHelper2.NormalCdf(-2.5)
                         _cellValues(2) = _binBoundary
                     ElseIf _bucket = 8 Then
                         _binBoundary = 2.5 * _chartParams.Sigma(_segmentIndex) + _chartParams.Mean(_segmentIndex)
-                        _meanShift = 1.0# - StatisticsHelper.NormalCdf(2.5)
+                        _meanShift = 1.0# - MathHelper2.NormalCdf(2.5)
                         _cellValues(1) = _binBoundary
                     Else
                         _chiSquare = _deviationArray(_bucket - 1)
                         _dfValue = _deviationArray(_bucket)
-                        _varianceValue = StatisticsHelper.NormalCdf(_chiSquare)
-                        _skewValue = StatisticsHelper.NormalCdf(_dfValue)
+                        _varianceValue = MathHelper2.NormalCdf(_chiSquare)
+                        _skewValue = MathHelper2.NormalCdf(_dfValue)
 
 
                         ' The expected share of an inner class is the normal probability between
@@ -189,9 +189,9 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
             ' With fewer than 1 degree of freedom, the p-value is set to 0. It is then below any
             ' positive alpha and takes the first branch below.
             If _lastIndex >= 1 Then
-                ' The p-value is 1 minus StatisticsHelper.Evaluate of the summed statistic and the
+                ' The p-value is 1 minus MathHelper2.Evaluate of the summed statistic and the
                 ' degrees of freedom.
-                _maxValue = 1 - StatisticsHelper.Evaluate(_originX, _lastIndex)
+                _maxValue = 1 - MathHelper2.Evaluate(_originX, _lastIndex)
             Else
                 _maxValue = 0
             End If

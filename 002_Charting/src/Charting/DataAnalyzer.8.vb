@@ -133,7 +133,7 @@ Partial Friend NotInheritable Class DataAnalyzer
                 End If
                 ' The probability is the upper tail of the F distribution at Angle with Delta and
                 ' Gamma degrees of freedom.
-                Ratio = 1 - StatisticsHelper.CumulativeF(Angle, Delta, Gamma)
+                Ratio = 1 - MathHelper2.CumulativeF(Angle, Delta, Gamma)
                 ColumnValues(1) = Delta
                 ColumnValues(2) = Gamma
                 ColumnValues(3) = RSquared

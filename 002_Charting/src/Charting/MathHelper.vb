@@ -540,5 +540,29 @@ Namespace Charting
 
 #End Region
 
+#Region "Reading formula and cell arguments"
+
+        ''' <summary>
+        ''' Reads a number from a cell or argument: number gets its value and status 0, or 0 and
+        ''' status 1 when the value is not a number.
+        ''' </summary>
+        Public Sub SplitNumericDate(ByVal value As Object, ByRef number As Double, ByRef status As Integer)
+            If value IsNot Nothing AndAlso Not IsDBNull(value) AndAlso IsNumeric(value) Then
+                number = CDbl(value)
+                status = 0
+            Else
+                number = 0
+                status = 1
+            End If
+        End Sub
+
+        ''' <summary>The number a formula argument holds, or the missing marker when it holds none.</summary>
+        Public Function VarToNum(ByVal value As Object) As Double
+            If value Is Nothing OrElse IsDBNull(value) OrElse Not IsNumeric(value) Then Return Missing
+            Return CDbl(value)
+        End Function
+
+#End Region
+
     End Module
 End Namespace

@@ -8,14 +8,14 @@ Partial Module ProbabilityCalculator
    Public Sub ComputeIntervalProbability(ByRef state As DistributionState)
       If state.Runs >= state.MinRuns And state.Runs <= state.MaxRuns Then
          Dim distance As Double = Math.Abs(state.Runs - state.MeanRuns)
-         state.ProbEqual = StatisticsHelper.RunsProbability(state.TotalCount, state.Counts(1), state.Counts(2), state.Runs)
+         state.ProbEqual = MathHelper2.RunsProbability(state.TotalCount, state.Counts(1), state.Counts(2), state.Runs)
          ' The tail is summed from the nearer end of the range, and the other one-sided value is
          ' taken as a complement.
          If state.Runs - state.MinRuns <= state.MaxRuns - state.Runs Then
             ' The observed value is in the lower part of the range
             state.ProbLower = 0
             For i As Integer = CInt(state.MinRuns) To CInt(state.Runs - 1)
-               state.ProbLower = state.ProbLower + StatisticsHelper.RunsProbability(state.TotalCount, state.Counts(1), state.Counts(2), i)
+               state.ProbLower = state.ProbLower + MathHelper2.RunsProbability(state.TotalCount, state.Counts(1), state.Counts(2), i)
             Next
             state.ProbLower = state.ProbLower + state.ProbEqual
             ' P(R >= Runs) = 1 - P(R < Runs). ProbEqual is removed because ProbLower already
@@ -26,7 +26,7 @@ Partial Module ProbabilityCalculator
             Dim upperStart As Integer = CInt(Math.Ceiling(state.MeanRuns + distance))
             state.ProbTwoSided = state.ProbLower
             For j As Integer = upperStart To CInt(state.MaxRuns)
-               state.ProbTwoSided = state.ProbTwoSided + StatisticsHelper.RunsProbability(state.TotalCount, state.Counts(1), state.Counts(2), j)
+               state.ProbTwoSided = state.ProbTwoSided + MathHelper2.RunsProbability(state.TotalCount, state.Counts(1), state.Counts(2), j)
             Next
             ' When Runs lies above the mean but still in the lower half of the range, upperStart
             ' equals Runs and both tails count it, so the sum can pass 1. The cap keeps it a
@@ -36,7 +36,7 @@ Partial Module ProbabilityCalculator
             ' The observed value is in the upper part of the range
             state.ProbUpper = state.ProbEqual
             For n As Integer = CInt(state.Runs + 1) To CInt(state.MaxRuns)
-               state.ProbUpper = state.ProbUpper + StatisticsHelper.RunsProbability(state.TotalCount, state.Counts(1), state.Counts(2), n)
+               state.ProbUpper = state.ProbUpper + MathHelper2.RunsProbability(state.TotalCount, state.Counts(1), state.Counts(2), n)
             Next
             state.ProbLower = 1 - (state.ProbUpper - state.ProbEqual)
             ' This mirrors the upper-tail start, rounded down. A mean of 6.2 and Runs of 9 give a
@@ -44,7 +44,7 @@ Partial Module ProbabilityCalculator
             Dim lowerEnd As Integer = CInt(Math.Floor(state.MeanRuns - distance))
             state.ProbTwoSided = state.ProbUpper
             For o As Integer = CInt(state.MinRuns) To lowerEnd
-               state.ProbTwoSided = state.ProbTwoSided + StatisticsHelper.RunsProbability(state.TotalCount, state.Counts(1), state.Counts(2), o)
+               state.ProbTwoSided = state.ProbTwoSided + MathHelper2.RunsProbability(state.TotalCount, state.Counts(1), state.Counts(2), o)
             Next
             state.ProbTwoSided = Math.Min(state.ProbTwoSided, 1)
          End If
@@ -77,8 +77,8 @@ Partial Module ProbabilityCalculator
          Else
             state.Z = -1.7E+308
          End If
-         state.ProbLower = StatisticsHelper.NormalCdf(state.Z)
-         state.ProbUpper = 1 - StatisticsHelper.NormalCdf(state.Z)
+         state.ProbLower = MathHelper2.NormalCdf(state.Z)
+         state.ProbUpper = 1 - MathHelper2.NormalCdf(state.Z)
          ' Runs equal to the mean counts as the upper side, here and in the correction above.
          If state.Runs >= state.MeanRuns Then
             state.ProbTwoSided = 2 * state.ProbUpper
@@ -123,8 +123,8 @@ Partial Module ProbabilityCalculator
          Else
             state.Z = -1.7E+308
          End If
-         state.ProbLower = StatisticsHelper.NormalCdf(state.Z)
-         state.ProbUpper = 1 - StatisticsHelper.NormalCdf(state.Z)
+         state.ProbLower = MathHelper2.NormalCdf(state.Z)
+         state.ProbUpper = 1 - MathHelper2.NormalCdf(state.Z)
          If state.Runs >= state.MeanRuns Then
             state.ProbTwoSided = 2 * state.ProbUpper
          Else
@@ -149,21 +149,21 @@ Partial Module ProbabilityCalculator
          Dim distance As Double = Math.Abs(state.Runs - state.MeanRuns)
          ' For more than 2 values the point probability is the CDF step at Runs. With exactly 2
          ' values the CDF at Runs is used as it stands.
-         state.ProbEqual = If(state.TotalCount > 2, StatisticsHelper.RunsUpDownCdf(state.TotalCount, state.Runs) - StatisticsHelper.RunsUpDownCdf(state.TotalCount, state.Runs - 1), StatisticsHelper.RunsUpDownCdf(state.TotalCount, state.Runs))
+         state.ProbEqual = If(state.TotalCount > 2, MathHelper2.RunsUpDownCdf(state.TotalCount, state.Runs) - MathHelper2.RunsUpDownCdf(state.TotalCount, state.Runs - 1), MathHelper2.RunsUpDownCdf(state.TotalCount, state.Runs))
          ' Unlike the two-group case, the side is chosen by the mean rather than by the middle of
          ' the range.
          If state.Runs < state.MeanRuns Then
-            state.ProbLower = StatisticsHelper.RunsUpDownCdf(state.TotalCount, state.Runs)
+            state.ProbLower = MathHelper2.RunsUpDownCdf(state.TotalCount, state.Runs)
             state.ProbUpper = 1 - (state.ProbLower - state.ProbEqual)
             Dim upperStart As Integer = CInt(Math.Ceiling(state.MeanRuns + distance))
             ' The upper tail P(R >= upperStart) is 1 minus the CDF just below upperStart.
-            state.ProbTwoSided = state.ProbLower + 1 - If(state.TotalCount > 2, StatisticsHelper.RunsUpDownCdf(state.TotalCount, upperStart - 1), StatisticsHelper.RunsUpDownCdf(state.TotalCount, upperStart))
+            state.ProbTwoSided = state.ProbLower + 1 - If(state.TotalCount > 2, MathHelper2.RunsUpDownCdf(state.TotalCount, upperStart - 1), MathHelper2.RunsUpDownCdf(state.TotalCount, upperStart))
             state.ProbTwoSided = Math.Min(state.ProbTwoSided, 1)
          Else
-            state.ProbLower = StatisticsHelper.RunsUpDownCdf(state.TotalCount, state.Runs)
+            state.ProbLower = MathHelper2.RunsUpDownCdf(state.TotalCount, state.Runs)
             state.ProbUpper = 1 - (state.ProbLower - state.ProbEqual)
             Dim lowerEnd As Integer = CInt(Math.Floor(state.MeanRuns - distance))
-            state.ProbTwoSided = state.ProbUpper + StatisticsHelper.RunsUpDownCdf(state.TotalCount, lowerEnd)
+            state.ProbTwoSided = state.ProbUpper + MathHelper2.RunsUpDownCdf(state.TotalCount, lowerEnd)
             state.ProbTwoSided = Math.Min(state.ProbTwoSided, 1)
          End If
       Else
@@ -193,8 +193,8 @@ Partial Module ProbabilityCalculator
          Else
             state.Z = -1.7E+308
          End If
-         state.ProbLower = StatisticsHelper.NormalCdf(state.Z)
-         state.ProbUpper = 1 - StatisticsHelper.NormalCdf(state.Z)
+         state.ProbLower = MathHelper2.NormalCdf(state.Z)
+         state.ProbUpper = 1 - MathHelper2.NormalCdf(state.Z)
          If state.Runs >= state.MeanRuns Then
             state.ProbTwoSided = 2 * state.ProbUpper
          Else

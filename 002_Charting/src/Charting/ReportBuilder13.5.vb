@@ -190,7 +190,7 @@ Namespace Charting
                             ' 2)) * (1 + 6/nu) + nu / (9(nu - 2) n).
                             _rightMargin = (_chartParams.Cpk(_segmentNumber) * _chartParams.Cpk(_segmentNumber) / (2 * (_bottomMargin - 2))) * (1 + 6 / _bottomMargin)
                             _rightMargin = _rightMargin + _bottomMargin / (9 * (_bottomMargin - 2)) / _chartParams.capcount(_segmentNumber)
-                            _topMargin = StatisticsHelper.InverseNormal(_rangeValue / 2)
+                            _topMargin = MathHelper2.InverseNormal(_rangeValue / 2)
                             ' Abs keeps Sqrt from getting a negative argument. The sign of the
                             ' margin comes from the quantile, so cpkLower adds it and cpkUpper
                             ' subtracts it.
@@ -212,8 +212,8 @@ Namespace Charting
                             _bottomMargin = _chartParams.capcount(_segmentNumber) - 1
                             ' Cp limits scale Cp by Sqrt(chi-square quantile / nu), using
                             ' _rangeValue split evenly between the two tails.
-                            _lowerLimit = StatisticsHelper.InverseChiSquare(_rangeValue / 2, _chartParams.capcount(_segmentNumber) - 1)
-                            _upperLimit = StatisticsHelper.InverseChiSquare(1 - _rangeValue / 2, _chartParams.capcount(_segmentNumber) - 1)
+                            _lowerLimit = MathHelper2.InverseChiSquare(_rangeValue / 2, _chartParams.capcount(_segmentNumber) - 1)
+                            _upperLimit = MathHelper2.InverseChiSquare(1 - _rangeValue / 2, _chartParams.capcount(_segmentNumber) - 1)
                             _chartParams.cpLower(_segmentNumber) = _chartParams.Cp(_segmentNumber) * Sqrt(Abs(_lowerLimit / _bottomMargin))
                             _chartParams.cpUpper(_segmentNumber) = _chartParams.Cp(_segmentNumber) * Sqrt(Abs(_upperLimit / _bottomMargin))
                         End If

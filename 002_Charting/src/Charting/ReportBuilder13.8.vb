@@ -141,8 +141,8 @@ Namespace Charting
                 ' NormalProbability(zlower) is used as the fraction expected below the lower
                 ' limit. Multiplying by 100 gives percent and by 1,000,000 gives ppm. For example,
                 ' 0.00135 gives 0.135% and 1,350 ppm.
-                _rawParams(4) = FormatHelpers.FormatNumber(100 * StatisticsHelper.NormalProbability(_chartParams.zlower(_segmentNumber)), ResourceStrings.GetString(804723)) & ResourceStrings.GetString(29083)
-                _rawParams(5) = FormatHelpers.FormatNumber(1000000 * StatisticsHelper.NormalProbability(_chartParams.zlower(_segmentNumber)), ResourceStrings.GetString(804256))
+                _rawParams(4) = FormatHelpers.FormatNumber(100 * MathHelper2.NormalProbability(_chartParams.zlower(_segmentNumber)), ResourceStrings.GetString(804723)) & ResourceStrings.GetString(29083)
+                _rawParams(5) = FormatHelpers.FormatNumber(1000000 * MathHelper2.NormalProbability(_chartParams.zlower(_segmentNumber)), ResourceStrings.GetString(804256))
             Else
                 _rawParams(1) = ResourceStrings.GetString(820968)
                 _rawParams(2) = ResourceStrings.GetString(820968)
@@ -167,8 +167,8 @@ Namespace Charting
                 _rawParams(3) = FormatHelpers.FormatNumber(_chartParams.PercentUpper(_segmentNumber) * 10000, ResourceStrings.GetString(804256))
                 ' The fraction above the upper limit is the complement of the cumulative value at
                 ' zupper. For example, 0.99865 leaves 0.00135, which is 0.135% and 1,350 ppm.
-                _rawParams(4) = FormatHelpers.FormatNumber(100 * (1 - StatisticsHelper.NormalProbability(_chartParams.zupper(_segmentNumber))), ResourceStrings.GetString(804723)) & ResourceStrings.GetString(29083)
-                _rawParams(5) = FormatHelpers.FormatNumber(1000000 * (1 - StatisticsHelper.NormalProbability(_chartParams.zupper(_segmentNumber))), ResourceStrings.GetString(804256))
+                _rawParams(4) = FormatHelpers.FormatNumber(100 * (1 - MathHelper2.NormalProbability(_chartParams.zupper(_segmentNumber))), ResourceStrings.GetString(804723)) & ResourceStrings.GetString(29083)
+                _rawParams(5) = FormatHelpers.FormatNumber(1000000 * (1 - MathHelper2.NormalProbability(_chartParams.zupper(_segmentNumber))), ResourceStrings.GetString(804256))
             Else
                 _rawParams(1) = ResourceStrings.GetString(820968)
                 _rawParams(2) = ResourceStrings.GetString(820968)
@@ -195,7 +195,7 @@ Namespace Charting
                 outPercent = _chartParams.PercentLower(_segmentNumber) + _chartParams.PercentUpper(_segmentNumber)
                 ' The expected outside percent is the sum of both tails. For example, 0.135% +
                 ' 0.135% = 0.27%.
-                expectedOutPercent = 100 * StatisticsHelper.NormalProbability(_chartParams.zlower(_segmentNumber)) + 100 * (1 - StatisticsHelper.NormalProbability(_chartParams.zupper(_segmentNumber)))
+                expectedOutPercent = 100 * MathHelper2.NormalProbability(_chartParams.zlower(_segmentNumber)) + 100 * (1 - MathHelper2.NormalProbability(_chartParams.zupper(_segmentNumber)))
 
                 _rawParams(1) = outCount.ToString() & ResourceStrings.GetString(175667) & _chartParams.capcount(_segmentNumber).ToString()
                 _rawParams(2) = FormatHelpers.FormatNumber(outPercent, ResourceStrings.GetString(804723)) & ResourceStrings.GetString(29083)
@@ -233,7 +233,7 @@ Namespace Charting
                 inPercent = 100 - _chartParams.PercentLower(_segmentNumber) - _chartParams.PercentUpper(_segmentNumber)
                 ' This equals 100 × (cumulative at zupper − cumulative at zlower). For example,
                 ' 0.00135 and 0.99865 give 99.73%.
-                expectedInPercent = 100 - 100 * StatisticsHelper.NormalProbability(_chartParams.zlower(_segmentNumber)) - 100 * (1 - StatisticsHelper.NormalProbability(_chartParams.zupper(_segmentNumber)))
+                expectedInPercent = 100 - 100 * MathHelper2.NormalProbability(_chartParams.zlower(_segmentNumber)) - 100 * (1 - MathHelper2.NormalProbability(_chartParams.zupper(_segmentNumber)))
 
                 ' Only this table uses slot 0. It holds the spec width, for example 10.5 − 9.5 =
                 ' 1.0.

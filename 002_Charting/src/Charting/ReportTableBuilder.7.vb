@@ -59,7 +59,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
                     If AxisMaxX > 0 Then
                         ' Upper-tail probability. An F of zero or less skips the lookup and gets p
                         ' = 1.
-                        AxisMinX = 1 - StatisticsHelper.FDistribution(AxisMaxX, AxisMaxY, AxisMinY)
+                        AxisMinX = 1 - MathHelper2.FDistribution(AxisMaxX, AxisMaxY, AxisMinY)
                     Else
                         AxisMinX = 1
                     End If

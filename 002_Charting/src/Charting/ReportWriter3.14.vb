@@ -41,7 +41,7 @@ Partial Module ReportWriter3
 
         Dim Q As Double = Data.ConfLevel / 2
         ' Abs keeps T positive whichever tail Q falls in, so every limit below is Value ± T·SE.
-        T = Math.Abs(StatisticsHelper.InverseNormal(Q))
+        T = Math.Abs(MathHelper2.InverseNormal(Q))
         Dim T2 As Double = T * T
 
         Dim C As Double = Data.Continuity
