@@ -1461,5 +1461,35 @@ Namespace Charting
 
 #End Region
 
+#Region "Noncentral F and power"
+
+        ''' <summary>Noncentral F lower tail with noncentrality lambda (Poisson mixture of beta tails).</summary>
+        Public Function NoncentralFCdf(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double, ByVal lambda As Double) As Double
+            If f <= 0 Then Return 0
+            Dim x As Double = df1 * f / (df1 * f + df2)
+            Dim half As Double = lambda / 2
+            Dim last As Integer = CInt(half + 10 * Math.Sqrt(half) + 50)
+            Dim sum As Double = 0
+            For j As Integer = 0 To last
+                Dim weight As Double = Math.Exp(-half + If(j = 0, 0.0, j * Math.Log(half)) - LogGamma(j + 1))
+                If half = 0 AndAlso j > 0 Then Exit For
+                sum += weight * IncompleteBeta(x, df1 / 2 + j, df2 / 2)
+            Next
+            Return Math.Min(sum, 1.0)
+        End Function
+
+        ''' <summary>
+        ''' Power of the F test at level alpha for the observed F ratio, with the effect taken as
+        ''' Cohen's f² = F df1 / df2 and noncentrality λ = f² n for n observations.
+        ''' </summary>
+        Public Function FPower(ByVal fRatio As Double, ByVal df1 As Double, ByVal df2 As Double, ByVal n As Double, ByVal alpha As Double) As Double
+            If df1 <= 0 OrElse df2 <= 0 OrElse fRatio < 0 OrElse alpha <= 0 OrElse alpha >= 1 Then Return -1.7E+308
+            Dim lambda As Double = fRatio * df1 / df2 * n
+            Dim critical As Double = FInverse(1 - alpha, df1, df2)
+            Return 1 - NoncentralFCdf(critical, df1, df2, lambda)
+        End Function
+
+#End Region
+
     End Module
 End Namespace
