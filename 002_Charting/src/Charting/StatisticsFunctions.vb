@@ -10,7 +10,7 @@ Imports System
 #Disable Warning BC42105 ' Function doesn't return a value on all code paths
 #End If
 Namespace Charting
-Module StatisticsFunctions
+Partial Module StatisticsFunctions
 
     Public Function FindLeftInterval( _
      ByRef v_size As Integer, _
