@@ -629,5 +629,867 @@ Namespace Charting
 
 #End Region
 
+#Region "More aliases and test distributions"
+
+        ''' <summary>Standard normal lower tail (same as NormalCdf).</summary>
+        Public Function ProbZ(ByVal z As Double) As Double
+            Return NormalCdf(z)
+        End Function
+
+        ''' <summary>Standard normal lower tail (same as NormalCdf).</summary>
+        Public Function Fmtzlong(ByVal z As Double) As Double
+            Return NormalCdf(z)
+        End Function
+
+        ''' <summary>Standard normal lower tail (same as NormalCdf); callers double the upper tail of |z|.</summary>
+        Public Function SquareRoot(ByVal z As Double) As Double
+            Return NormalCdf(z)
+        End Function
+
+        ''' <summary>Student t lower tail (same as TCdf).</summary>
+        Public Function StudentTCdf(ByVal t As Double, ByVal df As Double) As Double
+            Return TCdf(t, df)
+        End Function
+
+        ''' <summary>Student t lower tail (same as TCdf), used for the one-sided tests of an equivalence range.</summary>
+        Public Function TailProbability(ByVal t As Double, ByVal df As Double) As Double
+            Return TCdf(t, df)
+        End Function
+
+        ''' <summary>t quantile (same as InverseT); callers take Math.Abs for a critical value.</summary>
+        Public Function CriticalValue(ByVal p As Double, ByVal df As Double) As Double
+            Return InverseT(p, df)
+        End Function
+
+        ''' <summary>F lower tail (same as FProb).</summary>
+        Public Function FDistribution(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
+            Return FProb(f, df1, df2)
+        End Function
+
+        ''' <summary>F lower tail (same as FProb).</summary>
+        Public Function CumulativeF(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
+            Return FProb(f, df1, df2)
+        End Function
+
+        ''' <summary>F quantile (same as FInverse).</summary>
+        Public Function InverseFDistribution(ByVal p As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
+            Return FInverse(p, df1, df2)
+        End Function
+
+        ''' <summary>F lower tail (same as FProb).</summary>
+        Public Function Getf(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
+            Return FProb(f, df1, df2)
+        End Function
+
+        ''' <summary>F quantile (same as FInverse).</summary>
+        Public Function InverseF(ByVal p As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
+            Return FInverse(p, df1, df2)
+        End Function
+
+        ''' <summary>
+        ''' Lower tail of Hotelling's T² for p variables and df error degrees of freedom, through
+        ''' F = (df - p + 1) T² / (p df) on p and df - p + 1 degrees of freedom.
+        ''' </summary>
+        Public Function PValue(ByVal t2 As Double, ByVal p As Double, ByVal df As Double) As Double
+            If df - p + 1 <= 0 OrElse p <= 0 Then Return 0
+            Return FProb((df - p + 1) * t2 / (p * df), p, df - p + 1)
+        End Function
+
+        ''' <summary>
+        ''' Exact probability of exactly r runs in a random arrangement of n1 items of one kind and
+        ''' n2 of the other (n = n1 + n2).
+        ''' </summary>
+        Public Function RunsProbability(ByVal n As Double, ByVal n1 As Double, ByVal n2 As Double, ByVal r As Double) As Double
+            If n1 <= 0 OrElse n2 <= 0 OrElse r < 2 Then Return 0
+            Dim logTotal As Double = TableUtil.LogChoose(n1 + n2, n1)
+            Dim k As Double
+            If r Mod 2 = 0 Then
+                k = r / 2
+                Return 2 * Math.Exp(TableUtil.LogChoose(n1 - 1, k - 1) + TableUtil.LogChoose(n2 - 1, k - 1) - logTotal)
+            Else
+                k = (r - 1) / 2
+                Return Math.Exp(TableUtil.LogChoose(n1 - 1, k) + TableUtil.LogChoose(n2 - 1, k - 1) - logTotal) + Math.Exp(TableUtil.LogChoose(n1 - 1, k - 1) + TableUtil.LogChoose(n2 - 1, k) - logTotal)
+            End If
+        End Function
+
+        ''' <summary>
+        ''' P(R &lt;= r) for the number of runs up and down in a random ordering of n distinct
+        ''' values, from the count recursion R(n, r) = r R(n-1, r) + 2 R(n-1, r-1) + (n-r) R(n-1, r-2).
+        ''' </summary>
+        Public Function RunsUpDownCdf(ByVal n As Double, ByVal r As Double) As Double
+            Dim size As Integer = CInt(n)
+            If size < 2 Then Return 1
+            If r < 1 Then Return 0
+            If r >= size - 1 Then Return 1
+            ' Shares of the n! orderings, kept as probabilities to avoid overflow
+            Dim prev(size) As Double
+            prev(1) = 1.0
+            For m As Integer = 3 To size
+                Dim cur(size) As Double
+                For k As Integer = 1 To m - 1
+                    Dim v As Double = k * prev(k)
+                    If k >= 2 Then v += 2 * prev(k - 1)
+                    If k >= 3 Then v += (m - k) * prev(k - 2)
+                    cur(k) = v / m
+                Next
+                prev = cur
+            Next
+            Dim total As Double = 0
+            For k As Integer = 1 To Math.Min(CInt(Math.Floor(r)), size - 1)
+                total += prev(k)
+            Next
+            Return Math.Min(total, 1.0)
+        End Function
+
+#End Region
+
+#Region "Circular statistics"
+
+        ''' <summary>An angle in radians as degrees in [0, 360).</summary>
+        Public Function RadToDeg360(ByVal radians As Double) As Double
+            Dim degrees As Double = radians * 180.0 / Math.PI
+            degrees = degrees - 360.0 * Math.Floor(degrees / 360.0)
+            If degrees >= 360.0 Then degrees -= 360.0
+            Return degrees
+        End Function
+
+        ''' <summary>The modified Bessel function I_order(x) for order 0 or 1 (power series).</summary>
+        Public Function CondProb(ByVal order As Integer, ByVal x As Double) As Double
+            Dim half As Double = x / 2
+            Dim term As Double = If(order = 0, 1.0, half)
+            Dim sum As Double = term
+            For k As Integer = 1 To 1000
+                term *= half * half / (k * (k + order))
+                sum += term
+                If term < sum * 0.0000000000000001 Then Exit For
+            Next
+            Return sum
+        End Function
+
+        ''' <summary>
+        ''' Estimates of the von Mises concentration from the mean resultant length rbar of n
+        ''' angles: kappa solves I1(kappa)/I0(kappa) = rbar (Best and Fisher's approximation), and
+        ''' kappaHat is its small-sample correction.
+        ''' </summary>
+        Public Sub SumProd(ByVal n As Double, ByVal rbar As Double, ByRef kappa As Double, ByRef kappaHat As Double)
+            If rbar < 0.53 Then
+                kappa = 2 * rbar + rbar ^ 3 + 5 * rbar ^ 5 / 6
+            ElseIf rbar < 0.85 Then
+                kappa = -0.4 + 1.39 * rbar + 0.43 / (1 - rbar)
+            ElseIf rbar < 1 Then
+                kappa = 1 / (rbar ^ 3 - 4 * rbar ^ 2 + 3 * rbar)
+            Else
+                kappa = 0
+            End If
+            If n <= 0 Then
+                kappaHat = kappa
+            ElseIf kappa < 2 Then
+                kappaHat = Math.Max(kappa - 2 / (n * kappa), 0)
+            Else
+                kappaHat = (n - 1) ^ 3 * kappa / (n ^ 3 + n)
+            End If
+        End Sub
+
+#End Region
+
+#Region "Control chart constants"
+
+        ' The control chart code computes the same four constants of the subgroup size n under many
+        ' names: d2 and d3 (mean and standard deviation of the range, each with a table the caller
+        ' keeps), c4 (mean of the standard deviation) and sqrt(1 - c4²) from a c4 already found.
+
+        Private ReadOnly RangeMoments As New Dictionary(Of Integer, Double())
+
+        ''' <summary>
+        ''' d2(n) or d3(n) of the range of n standard normal values, from P(R &gt; w) =
+        ''' 1 - n ∫ φ(x) [Φ(x + w) - Φ(x)]^(n-1) dx: d2 = ∫ P(R &gt; w) dw and
+        ''' E(R²) = ∫ 2w P(R &gt; w) dw. The table holds the constants already found, by n.
+        ''' </summary>
+        Private Function RangeConstant(ByVal n As Double, ByRef table() As Double, ByVal spread As Boolean) As Double
+            Dim size As Integer = CInt(Math.Round(n))
+            If size < 2 Then Return 0
+            If table Is Nothing OrElse table.Length <= size Then ReDim Preserve table(size)
+            If table(size) <> 0 Then Return table(size)
+            Dim moments() As Double = Nothing
+            SyncLock RangeMoments
+                If Not RangeMoments.TryGetValue(size, moments) Then
+                    moments = ComputeRangeMoments(size)
+                    RangeMoments(size) = moments
+                End If
+            End SyncLock
+            If spread Then
+                table(size) = Math.Sqrt(Math.Max(moments(1) - moments(0) * moments(0), 0))
+            Else
+                table(size) = moments(0)
+            End If
+            Return table(size)
+        End Function
+
+        Private Function ComputeRangeMoments(ByVal n As Integer) As Double()
+            ' One grid step for x and w, so that x + w falls on the grid of Φ values.
+            Const StepX As Double = 0.02
+            Const StepW As Double = StepX
+            Dim nx As Integer = CInt(16 / StepX)
+            Dim nw As Integer = CInt(12 / StepW)
+            Dim phi(nx + nw) As Double, dens(nx) As Double
+            For i As Integer = 0 To nx + nw
+                Dim x As Double = -8 + i * StepX
+                phi(i) = NormalCdf(x)
+                If i <= nx Then dens(i) = NormalDensity(x)
+            Next
+            Dim mean As Double = 0, second As Double = 0
+            For j As Integer = 0 To nw
+                Dim w As Double = j * StepW
+                Dim inner As Double = 0
+                For i As Integer = 0 To nx
+                    Dim v As Double = dens(i) * Math.Pow(Math.Max(phi(i + j) - phi(i), 0), n - 1)
+                    inner += SimpsonWeight(i, nx) * v
+                Next
+                Dim tail As Double = 1 - n * inner * StepX / 3
+                mean += SimpsonWeight(j, nw) * tail
+                second += SimpsonWeight(j, nw) * 2 * w * tail
+            Next
+            Return New Double() {mean * StepW / 3, second * StepW / 3}
+        End Function
+
+        Private Function SimpsonWeight(ByVal i As Integer, ByVal last As Integer) As Double
+            If i = 0 OrElse i = last Then Return 1
+            If i Mod 2 = 1 Then Return 4
+            Return 2
+        End Function
+
+        ''' <summary>c4(n) = sqrt(2 / (n - 1)) Γ(n / 2) / Γ((n - 1) / 2); 1 for n below 2.</summary>
+        Private Function C4Constant(ByVal n As Double) As Double
+            If n < 2 Then Return 1
+            Return Math.Sqrt(2 / (n - 1)) * Math.Exp(LogGamma(n / 2) - LogGamma((n - 1) / 2))
+        End Function
+
+        Private Function SdOfStdDev(ByVal c4 As Double) As Double
+            Return Math.Sqrt(Math.Max(1 - c4 * c4, 0))
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function CalculateMeanFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function LookupTableValue2(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function A2Factor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function AnnXSigmaSecondary(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function InterceptFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function GetRangeFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function LookupDivisor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function LookupDivisorFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function GetD2(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function GetD2Factor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function D2Factor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function ComputeD2(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function GetUpperFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function LookupValueFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function GetSigmaFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function RangeSpreadFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function LookupSeriesFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d2(n), the mean range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function d25(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, False)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function CalculateD3Factor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function LookupTableValue(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function D3Factor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function AnnXSigmaPrimary(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function BetaFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function LookupSigmaFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function GetD3Factor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function LookupCoefficient(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function LookupSigmaLimitFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function GetD3(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function ComputeD3(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function GetLowerFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function LookupSampleFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function Getb2(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function GetSampleSigmaFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function RangeCenterFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function LookupCountFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function d4(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function LookupFactor(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function d3(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function GetC2(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function D3Rout(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function D3Constant(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function d3Compute(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>d3(n), the standard deviation of the range of n normal values in sigmas; table caches the constants.</summary>
+        Public Function GetD3Constant(ByVal n As Double, ByRef table() As Double) As Double
+            Return RangeConstant(n, table, True)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function CalculateD2Factor(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function ComputeF1Factor(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function ComputeFactor(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function D2Factor(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function QCFirstStageGSigma(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function SigmaFactor(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function GetBiasFactor(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function D2Constant(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function C4Factor(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function EstimateSigmaFactor(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function GetC4(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function GetC4Factor(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function ComputeC4(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function ComputeBias(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function GetCountFactor(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function d5(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function AdjustCount(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function f1mu(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function ComputeOrigin(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function ComputeOffset(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function GetDeviationFactor(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function cdf_chisq(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function SigmaArgument(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function UnbiasingConstant(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function ComputeGroupSigma(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function SigmaCenterFactor(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function DegreesOfFreedom(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function NormalizeCount(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>c4(n), the mean of the sample standard deviation of n normal values in sigmas.</summary>
+        Public Function GetRangeFactor(ByVal n As Double) As Double
+            Return C4Constant(n)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function CalculateF1Factor(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function LookupScaledFactor(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function ComputeFactor2(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function F1Factor(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function AnnSSigmaPrimary(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function SecondarySigmaFactor(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function GetF1Factor(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function MeanConstant(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function ComputeRangeSigmaFactor(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function GetMeanConstant(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function GetFirstMeanConstant(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function GetF1(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function MeanFactor(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function ComputeF1(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function ComputeDenominator(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function GetSigmaFactor(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function d39(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function SigmaFactor(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function f1(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function ComputeUpperFactor(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function GetA3(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function GetRangeDeviationFactor(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function cdf_chisqinv(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function F1Constant(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function ComputeAverageLength(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function SigmaSpreadFactor(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function F1Rout(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+        ''' <summary>sqrt(1 - c4²), the standard deviation of the sample standard deviation in sigmas, from c4 of subgroup size n.</summary>
+        Public Function GetF1Constant(ByVal n As Double, ByVal c4 As Double) As Double
+            Return SdOfStdDev(c4)
+        End Function
+
+#End Region
+
+#Region "t and F under the names of the equivalence and band code"
+
+        ''' <summary>Student t lower tail (same as TCdf); the second argument is the degrees of freedom.</summary>
+        Public Function ScaleValue(ByVal t As Double, ByVal df As Double) As Double
+            Return TCdf(t, df)
+        End Function
+
+        ''' <summary>t quantile (same as InverseT).</summary>
+        Public Function ScaleRatio(ByVal p As Double, ByVal df As Double) As Double
+            Return InverseT(p, df)
+        End Function
+
+        ''' <summary>t quantile (same as InverseT).</summary>
+        Public Function FractP(ByVal p As Double, ByVal df As Double) As Double
+            Return InverseT(p, df)
+        End Function
+
+        ''' <summary>F quantile (same as FInverse).</summary>
+        Public Function DfTInv(ByVal p As Double, ByVal df1 As Double, ByVal df2 As Double) As Double
+            Return FInverse(p, df1, df2)
+        End Function
+
+#End Region
+
+#Region "Uniformity tests on the circle and order-statistic limits"
+
+        ''' <summary>
+        ''' Upper tail P(V &gt; v) of Kuiper's statistic in Stephens' modified form,
+        ''' 2 Σ (4j²v² - 1) exp(-2j²v²).
+        ''' </summary>
+        Public Function ProbHod(ByVal v As Double) As Double
+            If v <= 0.4 Then Return 1
+            Dim sum As Double = 0
+            For j As Integer = 1 To 100
+                Dim term As Double = (4 * j * j * v * v - 1) * Math.Exp(-2 * j * j * v * v)
+                sum += term
+                If Math.Abs(term) < 0.000000000001 Then Exit For
+            Next
+            Return Math.Max(0, Math.Min(1, 2 * sum))
+        End Function
+
+        ''' <summary>
+        ''' Upper tail P(U² &gt; u) of Watson's statistic in Stephens' modified form,
+        ''' 2 Σ (-1)^(j-1) exp(-2j²π²u).
+        ''' </summary>
+        Public Function ProbW2(ByVal u As Double) As Double
+            If u <= 0.01 Then Return 1
+            Dim sum As Double = 0
+            For j As Integer = 1 To 100
+                Dim term As Double = Math.Exp(-2 * j * j * Math.PI * Math.PI * u)
+                sum += If(j Mod 2 = 1, term, -term)
+                If term < 0.000000000001 Then Exit For
+            Next
+            Return Math.Max(0, Math.Min(1, 2 * sum))
+        End Function
+
+        ''' <summary>
+        ''' Distribution-free confidence limits for the p quantile of n sorted values: the ranks
+        ''' lowerRank and upperRank of the order statistics with P(X &lt; lowerRank) and
+        ''' P(X &gt;= upperRank) each at most alpha / 2 for X ~ Binomial(n, p); lowerTail is the
+        ''' first of these. A rank that no order statistic meets is 0. An alpha outside (0, 1) (the
+        ''' callers pass one not yet set) is taken as 0.05 and handed back.
+        ''' </summary>
+        Public Sub ComputeMedianLimits(ByVal n As Double, ByVal p As Double, ByRef alpha As Double, ByRef lowerRank As Double, ByRef upperRank As Double, ByRef lowerTail As Double)
+            If alpha <= 0 OrElse alpha >= 1 Then alpha = 0.05
+            Dim size As Integer = CInt(n)
+            lowerRank = 0
+            upperRank = 0
+            lowerTail = 0
+            If size <= 0 Then Return
+            Dim cum(size) As Double
+            Dim running As Double = 0
+            For k As Integer = 0 To size
+                running += Math.Exp(TableUtil.LogChoose(size, k) + k * Math.Log(p) + (size - k) * Math.Log(1 - p))
+                cum(k) = running
+            Next
+            For r As Integer = 1 To size
+                If cum(r - 1) > alpha / 2 Then Exit For
+                lowerRank = r
+                lowerTail = cum(r - 1)
+            Next
+            For s As Integer = 1 To size
+                If 1 - cum(s - 1) <= alpha / 2 Then
+                    upperRank = s
+                    Exit For
+                End If
+            Next
+        End Sub
+
+#End Region
+
+#Region "Noncentral F and power"
+
+        ''' <summary>Noncentral F lower tail with noncentrality lambda (Poisson mixture of beta tails).</summary>
+        Public Function NoncentralFCdf(ByVal f As Double, ByVal df1 As Double, ByVal df2 As Double, ByVal lambda As Double) As Double
+            If f <= 0 Then Return 0
+            Dim x As Double = df1 * f / (df1 * f + df2)
+            Dim half As Double = lambda / 2
+            Dim last As Integer = CInt(half + 10 * Math.Sqrt(half) + 50)
+            Dim sum As Double = 0
+            For j As Integer = 0 To last
+                Dim weight As Double = Math.Exp(-half + If(j = 0, 0.0, j * Math.Log(half)) - LogGamma(j + 1))
+                If half = 0 AndAlso j > 0 Then Exit For
+                sum += weight * IncompleteBeta(x, df1 / 2 + j, df2 / 2)
+            Next
+            Return Math.Min(sum, 1.0)
+        End Function
+
+        ''' <summary>
+        ''' Power of the F test at level alpha for the observed F ratio, with the effect taken as
+        ''' Cohen's f² = F df1 / df2 and noncentrality λ = f² n for n observations.
+        ''' </summary>
+        Public Function FPower(ByVal fRatio As Double, ByVal df1 As Double, ByVal df2 As Double, ByVal n As Double, ByVal alpha As Double) As Double
+            If df1 <= 0 OrElse df2 <= 0 OrElse fRatio < 0 OrElse alpha <= 0 OrElse alpha >= 1 Then Return -1.7E+308
+            Dim lambda As Double = fRatio * df1 / df2 * n
+            Dim critical As Double = FInverse(1 - alpha, df1, df2)
+            Return 1 - NoncentralFCdf(critical, df1, df2, lambda)
+        End Function
+
+#End Region
+
     End Module
 End Namespace
