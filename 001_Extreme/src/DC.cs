@@ -34,6 +34,38 @@ namespace Extreme
                 get { return _value; }
             }
 
+            public void Add(double value)
+            {
+                // Updates the mean and the sums of powers of deviations (V, Z, AB) in one pass.
+                int n = _value.n + 1;
+                double delta = value - _value.Mean;
+                double deltaN = delta / n;
+                double term = delta * deltaN * (n - 1);
+                _value.AB += term * deltaN * deltaN * ((double)n * n - 3 * n + 3)
+                    + 6 * deltaN * deltaN * _value.V - 4 * deltaN * _value.Z;
+                _value.Z += term * deltaN * (n - 2) - 3 * deltaN * _value.V;
+                _value.V += term;
+                _value.Mean += deltaN;
+                _value.n = n;
+            }
+
+            public void Remove(double value)
+            {
+                // Reverses Add: the sums before the value was added are found from the lower
+                // powers first.
+                int n = _value.n;
+                double mean = (_value.Mean * n - value) / (n - 1);
+                double delta = value - mean;
+                double deltaN = delta / n;
+                double term = delta * deltaN * (n - 1);
+                _value.V -= term;
+                _value.Z -= term * deltaN * (n - 2) - 3 * deltaN * _value.V;
+                _value.AB -= term * deltaN * deltaN * ((double)n * n - 3 * n + 3)
+                    + 6 * deltaN * deltaN * _value.V - 4 * deltaN * _value.Z;
+                _value.Mean = mean;
+                _value.n = n - 1;
+            }
+
             public bool HasValue
             {
                 // At least two observations are needed, because a sample variance divides by n -

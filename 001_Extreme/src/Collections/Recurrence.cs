@@ -2,6 +2,7 @@ using System;
 using System.Linq;
 using System.Collections.Generic;
 using System.Globalization;
+using SortOrder = Extreme.Statistics.SortOrder;
 namespace Extreme.Collections
 {
     /// <summary>

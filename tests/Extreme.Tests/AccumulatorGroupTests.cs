@@ -1,0 +1,39 @@
+using Xunit;
+
+namespace Extreme.Tests
+{
+    public class AccumulatorGroupTests
+    {
+        [Fact]
+        public void VarianceOfIntegerGroupFollowsAddAndRemove()
+        {
+            // {1, 3, 5}: mean 3, squared deviations 4 + 0 + 4 = 8, variance 8 / 2 = 4.
+            var acc = new Int32ToDoubleAccumulator<double, DC.UB>();
+            acc.Reset();
+            acc.Add(1); acc.Add(3); acc.Add(5);
+            Assert.True(acc.HasValue);
+            Assert.Equal(4.0, acc.CurrentValue, 12);
+            // {1, 3}: variance 2.
+            acc.Remove(5);
+            Assert.Equal(2.0, acc.CurrentValue, 12);
+        }
+
+        [Fact]
+        public void MomentAccumulatorKeepsSumsOfPowersOfDeviations()
+        {
+            // {1, 2, 3, 10}: mean 4, deviations -3, -2, -1, 6.
+            var acc = new DC.TB();
+            acc.Reset();
+            foreach (var x in new double[] { 1, 2, 3, 10 }) acc.Add(x);
+            Assert.Equal(4, acc.CurrentValue.n);
+            Assert.Equal(50.0, acc.CurrentValue.V, 9);
+            Assert.Equal(180.0, acc.CurrentValue.Z, 9);
+            Assert.Equal(1394.0, acc.CurrentValue.AB, 9);
+            // {1, 2, 3}: deviations -1, 0, 1.
+            acc.Remove(10);
+            Assert.Equal(2.0, acc.CurrentValue.V, 9);
+            Assert.Equal(0.0, acc.CurrentValue.Z, 9);
+            Assert.Equal(2.0, acc.CurrentValue.AB, 9);
+        }
+    }
+}
