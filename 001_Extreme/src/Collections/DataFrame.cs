@@ -79,7 +79,7 @@ namespace Extreme.Collections {
 
 				// Sized from the first column only; the other columns are not checked here. An
 				// empty column sequence makes this indexing fail.
-				this.rowIndex = (Index<R>)(object)new Int64Index(columnArray[0].Length);
+				this.rowIndex = (Index<R>)(object)new IndexInt64(columnArray[0].Length);
 			} else {
 				List<int[]> headers;
 
@@ -493,7 +493,7 @@ namespace Extreme.Collections {
 						var newColumnIndex = value.Index as Index<R>;
 						if (newColumnIndex == null) {
 							if (typeof(R) == typeof(long))
-								rowIndex = (Index<R>)(object)new Int64Index(value.Length);
+								rowIndex = (Index<R>)(object)new IndexInt64(value.Length);
 							else
 								throw new InvalidOperationException
 									("The first column added to a data frame must have a valid index.");
@@ -1696,7 +1696,7 @@ namespace Extreme.Collections {
 				if (transformedCols[0].Length == RowCount)
 					rowIndex = this.rowIndex;
 				else if (typeof(R) == typeof(long))
-					rowIndex = (Index<R>)(object)new Int64Index(transformedCols[0].Length);
+					rowIndex = (Index<R>)(object)new IndexInt64(transformedCols[0].Length);
 				else
 					throw new DimensionMismatchException();
 			}
@@ -1737,7 +1737,7 @@ namespace Extreme.Collections {
 				if (transformedCols[0].Length == RowCount)
 					rowIndex = this.rowIndex;
 				else if (typeof(R) == typeof(long))
-					rowIndex = (Index<R>)(object)new Int64Index(transformedCols[0].Length);
+					rowIndex = (Index<R>)(object)new IndexInt64(transformedCols[0].Length);
 				else
 					throw new DimensionMismatchException();
 			}
@@ -1768,7 +1768,7 @@ namespace Extreme.Collections {
 			var newRowIndex = transformedCols[0].Index as Index<R1>;
 			if (newRowIndex == null) {
 				if (typeof(R1) == typeof(long))
-					newRowIndex = (Index<R1>)(object)new Int64Index(transformedCols[0].Length);
+					newRowIndex = (Index<R1>)(object)new IndexInt64(transformedCols[0].Length);
 				else
 					throw new DimensionMismatchException();
 			}

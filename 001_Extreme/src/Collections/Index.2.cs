@@ -242,9 +242,9 @@ namespace Extreme.Collections
             // When false, the returned index shares this index's array and dictionary, so later
             // additions here are visible to it.
             if (writableIndexes)
-                return Extreme.Collections.Index.Create<T>((T[])keyArray.Clone(), new Dictionary<T, Int32>(indexDictionary));
+                return Extreme.Collections.Index.CreateIndex<T>((T[])keyArray.Clone(), new Dictionary<T, Int32>(indexDictionary));
             else
-                return Extreme.Collections.Index.Create<T>(keyArray, indexDictionary);
+                return Extreme.Collections.Index.CreateIndex<T>(keyArray, indexDictionary);
         }
 
         /// <summary>
@@ -331,7 +331,7 @@ namespace Extreme.Collections
                     return this;
                 else
                     // Create a standard index.
-                    return new SimpleExactIndex<T>(
+                    return new SmallIndex<T>(
                         CollectionOperations.Create(indexes.Count, ValueFunction),
                         false, false /* don't copy */);
             }
@@ -387,7 +387,7 @@ namespace Extreme.Collections
         public override Index<T> Append(T value)
         {
             // Returns a new two-key index. This instance is unchanged.
-            return new SimpleExactIndex<T>(new T[] { constantValue, value }, false, false);
+            return new SmallIndex<T>(new T[] { constantValue, value }, false, false);
         }
 
         /// <summary>
@@ -401,7 +401,7 @@ namespace Extreme.Collections
             arr[0] = this.constantValue;
             // The constant comes first, so the keys of other start at position 1.
             other.CopyTo(arr, 1);
-            return new SimpleExactIndex<T>(arr, false, false);
+            return new SmallIndex<T>(arr, false, false);
         }
 
 

@@ -5,6 +5,7 @@ namespace Extreme.Collections
     using System.Linq;
     using Extreme.Mathematics;
     using Extreme.Mathematics.Generic;
+    using SortOrder = Extreme.Statistics.SortOrder;
 
     /// <summary>
     ///   Provides methods for indexing data collections.
@@ -156,12 +157,12 @@ namespace Extreme.Collections
         /// <summary>
         /// Both branches make the same call, so sortedPermutation has no effect on the result.
         /// </summary>
-        internal static Index<T> CreateIndex<T>(DiscreteKeyLookup<T> dictionary, int[] sortedPermutation)
+        internal static Index<T> CreateIndex<T>(ExactIndex<T> dictionary, int[] sortedPermutation)
         {
             if (sortedPermutation == null)
-                return dictionary.CreateIndex(true);
+                return dictionary.GetCompactRepresentation(true);
             else
-                return dictionary.CreateIndex(true);
+                return dictionary.GetCompactRepresentation(true);
         }
 
         /// <summary>

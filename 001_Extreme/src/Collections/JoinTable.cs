@@ -151,12 +151,11 @@ namespace Extreme.Collections
             var joinTable = new JoinTable<T>(JoinType.Outer);
 
             // Both lists feed one lookup, so the union index holds left's keys first and then keys
-            // found only in right. The meaning of the bool arguments is taken from
-            // DiscreteKeyLookup.
-            var indexer = new DiscreteKeyLookup<T>();
-            joinTable.leftMap = indexer.Create(left, false);
-            joinTable.rightMap = indexer.Create(right, true);
-            joinTable.index = indexer.CreateIndex(true);
+            // found only in right. The bool arguments say whether missing values are left out.
+            var indexer = new ExactIndex<T>();
+            joinTable.leftMap = indexer.CreateIndexes(left, false);
+            joinTable.rightMap = indexer.CreateIndexes(right, true);
+            joinTable.index = indexer.GetCompactRepresentation(true);
 
             return joinTable;
         }
@@ -176,7 +175,7 @@ namespace Extreme.Collections
                 Extreme.Collections.Index.Create(left);
             var count1 = right.Count;
             var rightMap = new int[count1];
-            var indexer = new DiscreteKeyLookup<T>();
+            var indexer = new ExactIndex<T>();
 
             for (int i = 0; i < count1; i++)
             {
@@ -186,12 +185,12 @@ namespace Extreme.Collections
                 // Right keys that are also in left get a slot in the new index, in right's order,
                 // and the other right rows map to -1.
                 if (k >= 0)
-                    rightMap[i] = indexer.Create(v, false);
+                    rightMap[i] = indexer.Lookup(v, false);
                 else
                     rightMap[i] = -1;
             }
 
-            var newIndex = indexer.CreateIndex(true);
+            var newIndex = indexer.GetCompactRepresentation(true);
             var mapNew = new int[left.Count];
             // The loop runs over leftIndex.Length while mapNew is sized left.Count; the two are
             // equal when Index.Create keeps every element. Left keys missing from right get what

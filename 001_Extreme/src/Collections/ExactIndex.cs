@@ -1,0 +1,18 @@
+namespace Extreme.Collections
+{
+    using System.Collections.Generic;
+
+    partial class ExactIndex<T>
+    {
+        private IComparer<T> comparer;
+        private IEqualityComparer<T> equalityComparer;
+        private Dictionary<T, int> indexDictionary;
+        private T[] keyArray;
+        private List<T> missingKeys;
+    }
+
+    partial class ConstantIndex<T>
+    {
+        private readonly T constantValue;
+    }
+}
