@@ -146,6 +146,10 @@ private bool _isAlreadyResult;
 		public static readonly DelegateAggregator<T1, T2, T3> Instance
 			= new DelegateAggregator<T1, T2, T3>();
 
+		public DelegateAggregator()
+			: this(Transform) {
+}
+
 		public DelegateAggregator(Func<T2, T2> vectorToScalar)
 			: base(vectorToScalar) {
  _isAlreadyResult = false;

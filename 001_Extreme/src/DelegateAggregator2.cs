@@ -133,6 +133,10 @@ private bool _isAlreadyResult;
 		public static readonly DelegateAggregator2<T1, T2, T3> Instance
 			= new DelegateAggregator2<T1, T2, T3>();
 
+		public DelegateAggregator2()
+			: this(Transform) {
+}
+
 		public DelegateAggregator2(Func<T2, T2> vectorToScalar)
 			: base(vectorToScalar) {
  _isAlreadyResult = false;

@@ -79,7 +79,7 @@ namespace Extreme.Collections
 		}
 
 		/// <summary>
-		/// This wrapper only stores the delegate; it does not override TryAggregate itself.
+		/// This wrapper applies the delegate to the whole vector.
 		/// </summary>
 		internal class DelegateAggregator
 			: Aggregator<T, U>
@@ -88,6 +88,12 @@ namespace Extreme.Collections
 			public DelegateAggregator(Func<Vector<T>, U> f)
 			{
 				_f = f;
+			}
+
+			public override bool TryAggregate(Vector<T> values, out U result)
+			{
+				result = _f(values);
+				return true;
 			}
 		}
 		#endregion

@@ -79,8 +79,7 @@ namespace Extreme.Collections
 		}
 
 		/// <summary>
-		/// This wrapper only stores the delegate and does not itself override the paired
-		/// TryAggregate.
+		/// This wrapper applies the delegate to the whole pair of vectors.
 		/// </summary>
 		internal class DelegateAggregator
 			: Aggregator2<T, U>
@@ -89,6 +88,12 @@ namespace Extreme.Collections
 			public DelegateAggregator(Func<Vector<T>, Vector<T>, U> f)
 			{
 				_f = f;
+			}
+
+			public override bool TryAggregate(Vector<T> values1, Vector<T> values2, out U result)
+			{
+				result = _f(values1, values2);
+				return true;
 			}
 		}
 		#endregion

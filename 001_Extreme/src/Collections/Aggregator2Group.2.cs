@@ -584,13 +584,13 @@ namespace Extreme.Collections
         internal class FunctionAggregator2Group<A> : Aggregator2Group<T>
         {
             private Func<Vector<A>, Vector<A>, T> aggregatorFunction;
-            private Aggregator2<A, T>.KB specializedAggregator;
+            private Aggregator2<A, T>.DelegateAggregator specializedAggregator;
 
             public FunctionAggregator2Group(Func<Vector<A>, Vector<A>, T> aggregator)
                 : base("<fun>")
             {
                 this.aggregatorFunction = aggregator;
-                this.specializedAggregator = new Aggregator2<A, T>.KB(aggregator);
+                this.specializedAggregator = new Aggregator2<A, T>.DelegateAggregator(aggregator);
             }
 
             protected override bool TrySpecialize(Type type, out IAggregator2<T> aggregator)
@@ -624,6 +624,12 @@ namespace Extreme.Collections
                 public SpecializedAggregator(Func<Vector<A>, Vector<A>, T> aggregator)
                 {
                     this.aggregatorFunction = aggregator;
+                }
+
+                public override bool TryAggregate(Vector<T2> values1, Vector<T2> values2, out T result)
+                {
+                    result = this.aggregatorFunction(values1.As<A>(), values2.As<A>());
+                    return true;
                 }
             }           
         }

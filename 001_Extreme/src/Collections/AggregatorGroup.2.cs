@@ -533,13 +533,13 @@ namespace Extreme.Collections
         internal class FunctionAggregatorGroup<A> : AggregatorGroup<T>
         {
             private Func<Vector<A>, T> aggregatorFunction;
-            private Aggregator<A, T>.CB specializedAggregator;
+            private Aggregator<A, T>.DelegateAggregator specializedAggregator;
 
             public FunctionAggregatorGroup(Func<Vector<A>, T> aggregator)
                 : base("<fun>")
             {
                 this.aggregatorFunction = aggregator;
-                this.specializedAggregator = new Aggregator<A, T>.CB(aggregator);
+                this.specializedAggregator = new Aggregator<A, T>.DelegateAggregator(aggregator);
             }
 
             protected override bool TrySpecialize(Type type, out IAggregator<T> aggregator)
@@ -574,6 +574,12 @@ namespace Extreme.Collections
                 public SpecializedAggregator(Func<Vector<A>, T> aggregator)
                 {
                     this.aggregatorFunction = aggregator;
+                }
+
+                public override bool TryAggregate(Vector<T2> values, out T result)
+                {
+                    result = this.aggregatorFunction(values.As<A>());
+                    return true;
                 }
             }
         }

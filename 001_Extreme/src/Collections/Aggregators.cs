@@ -167,7 +167,7 @@ namespace Extreme.Collections
         public static AggregatorGroup<T> Create<U, T>(Func<Vector<U>, T> f)
         {
             // Wraps the delegate so that it is called with each subgroup's values as a vector.
-            return new AggregatorGroup<T>.VD<U>(f);
+            return new AggregatorGroup<T>.FunctionAggregatorGroup<U>(f);
         }
 
         /// <summary>
@@ -828,7 +828,7 @@ namespace Extreme.Collections
         {
             // Wraps a two-vector delegate. Each call gets the paired subgroup values of both
             // variables.
-            return new Aggregator2Group<T>.TD<U>(f);
+            return new Aggregator2Group<T>.FunctionAggregator2Group<U>(f);
         }
 
         #region Correlation
@@ -847,16 +847,16 @@ namespace Extreme.Collections
                 switch (Type.GetTypeCode(type))
                 {
                     case TypeCode.Double:
-                        aggregator = new MB<double, double, DC.NB>();
+                        aggregator = new DelegateAggregator2<double, double, DC.NB>();
                         break;
                     case TypeCode.Int32:
-                        aggregator = new MB<int, double, GB<double, DC.NB>>();
+                        aggregator = new DelegateAggregator2<int, double, Int32ToDoubleAccumulator2<double, DC.NB>>();
                         break;
                     case TypeCode.Single:
-                        aggregator = new MB<float, double, IB<double, DC.NB>>();
+                        aggregator = new DelegateAggregator2<float, double, SingleToDoubleAccumulator2<double, DC.NB>>();
                         break;
                     case TypeCode.Decimal:
-                        aggregator = new MB<decimal, double, DC.OB>();
+                        aggregator = new DelegateAggregator2<decimal, double, DC.OB>();
                         break;
                     default:
                         // For other types the accumulator and aggregator types are closed over the
@@ -865,7 +865,7 @@ namespace Extreme.Collections
                         // requires a public parameterless constructor.
                         Type accumulatorType = typeof (DC.PB<>).MakeGenericType(
                             type);
-                        Type aggregatorType = typeof (EB<,,>).MakeGenericType(type, typeof (double),
+                        Type aggregatorType = typeof (DelegateAggregator<,,>).MakeGenericType(type, typeof (double),
                                                                                accumulatorType);
                         aggregator = (IAggregator2<double>) Activator.CreateInstance(aggregatorType);
                         break;
@@ -1080,13 +1080,13 @@ namespace Extreme.Collections
                 {
 
                     case TypeCode.Int32:
-                        aggregator = new MB<int, double, GB<double, DC.QB>>();
+                        aggregator = new DelegateAggregator2<int, double, Int32ToDoubleAccumulator2<double, DC.QB>>();
                         break;
                     case TypeCode.Double:
-                        aggregator = new MB<double, double, DC.QB>();
+                        aggregator = new DelegateAggregator2<double, double, DC.QB>();
                         break;
                     case TypeCode.Single:
-                        aggregator = new MB<float, double, IB<double, DC.QB>>();
+                        aggregator = new DelegateAggregator2<float, double, SingleToDoubleAccumulator2<double, DC.QB>>();
                         break;
                     default:
                         aggregator = null;
@@ -1283,8 +1283,8 @@ namespace Extreme.Collections
                         }
                         // Integer input is handled by wrapping the double-based accumulator, so
                         // the statistics are computed in double.
-                        aggregator = new DB<int, double, YD<double>,
-                            V<YD<double>, DC.TB>>(_fv1);
+                        aggregator = new DelegateAggregator<int, double, YD<double>,
+                            Int32ToDoubleAccumulator<YD<double>, DC.TB>>(_fv1);
                         break;
                     case TypeCode.Double:
                         if (_fv3 == null)
@@ -1293,7 +1293,7 @@ namespace Extreme.Collections
                                 a => a.Z*Math.Sqrt(a.O/Elementary.Pow(a.V, 3));
                             _fv3 = f;
                         }
-                        aggregator = new DB<double, double, YD<double>,
+                        aggregator = new DelegateAggregator<double, double, YD<double>,
                             DC.TB>(_fv3);
                         break;
                     default:
@@ -1334,8 +1334,8 @@ namespace Extreme.Collections
                         }
                         // As with skewness, integers reuse the double accumulator through a
                         // wrapper.
-                        aggregator = new DB<int, double, YD<double>,
-                            V<YD<double>, DC.TB>>(_fv1);
+                        aggregator = new DelegateAggregator<int, double, YD<double>,
+                            Int32ToDoubleAccumulator<YD<double>, DC.TB>>(_fv1);
                         break;
                     case TypeCode.Double:
                         if (_fv3 == null)
@@ -1344,7 +1344,7 @@ namespace Extreme.Collections
                                 a => a.O*a.AB/(a.V*a.V) - 3;
                             _fv3 = f;
                         }
-                        aggregator = new DB<double, double, YD<double>,
+                        aggregator = new DelegateAggregator<double, double, YD<double>,
                             DC.TB>(_fv3);
                         break;
                     default:
@@ -1774,7 +1774,7 @@ namespace Extreme.Collections
                 {
                     // The integer path wraps the double mean accumulator, so integer inputs are
                     // averaged in double.
-                    accumulator = default(V<double, MeanAccumulator>);
+                    accumulator = default(Int32ToDoubleAccumulator<double, MeanAccumulator>);
                     return true;
                 }
 
@@ -1849,7 +1849,7 @@ namespace Extreme.Collections
                 public override bool TryGetAccumulator(bool canRemove, out IAccumulator<decimal, double> accumulator)
                 {
                     // The decimal path also ends in the double mean accumulator.
-                    accumulator = default(BB<double, MeanAccumulator>);
+                    accumulator = default(DecimalToDoubleAccumulator<double, MeanAccumulator>);
                     return true;
                 }
 
@@ -2082,9 +2082,9 @@ namespace Extreme.Collections
                         aggregator = new DateTimeImpl(_probability);
                         break;
                     default:
-                        // For unsupported element types the aggregator is XD<double>.O and the
+                        // For unsupported element types the aggregator is NullAggregator<double>.Instance and the
                         // method returns false.
-                        aggregator = XD<double>.O;
+                        aggregator = NullAggregator<double>.Instance;
                         return false;
                 }
                 return true;
@@ -2753,7 +2753,7 @@ namespace Extreme.Collections
                             Func<double, double> f = z => Math.Sqrt(z);
                             _fd1 = f;
                         }
-                        aggregator = new EB<double, double, DC.UB>(_fd1);
+                        aggregator = new DelegateAggregator<double, double, DC.UB>(_fd1);
                         break;
                     case TypeCode.Int32:
                         if (_fd2 == null)
@@ -2761,7 +2761,7 @@ namespace Extreme.Collections
                             Func<double, double> f = z => Math.Sqrt(z);
                             _fd2 = f;
                         }
-                        aggregator = new EB<int, double, V<double, DC.UB>>(_fd2);
+                        aggregator = new DelegateAggregator<int, double, Int32ToDoubleAccumulator<double, DC.UB>>(_fd2);
                         break;
                     case TypeCode.Single:
                         if (_fd3 == null)
@@ -2769,7 +2769,7 @@ namespace Extreme.Collections
                             Func<double, double> f = z => Math.Sqrt(z);
                             _fd3 = f;
                         }
-                        aggregator = new EB<float, double, AB<double, DC.UB>>(_fd3);
+                        aggregator = new DelegateAggregator<float, double, SingleToDoubleAccumulator<double, DC.UB>>(_fd3);
                         break;
                     case TypeCode.Decimal:
                         if (_fd4 == null)
@@ -2778,7 +2778,7 @@ namespace Extreme.Collections
                             Func<double, double> f = z => Math.Sqrt((double) z);
                             _fd4 = f;
                         }
-                        aggregator = new EB<decimal, double,
+                        aggregator = new DelegateAggregator<decimal, double,
                             DC.VB>(_fd4);
                         break;
                     default:
@@ -2787,7 +2787,7 @@ namespace Extreme.Collections
                         // delegate is then compiled and given to the constructor of the reflected
                         // aggregator type.
                         Type typeAccum = typeof(DC.WB<>).MakeGenericType(type);
-                        Type aggregatorType = typeof(EB<,,>)
+                        Type aggregatorType = typeof(DelegateAggregator<,,>)
                             .MakeGenericType(type, typeof(double), typeAccum);
 
                         ParameterExpression x
@@ -2829,13 +2829,13 @@ namespace Extreme.Collections
                     case TypeCode.Int32:
                         // Int32 and Single are wrapped around the double variance accumulator, so
                         // their variance is computed in double.
-                        aggregator = new EB<int, double, V<double, DC.UB>>();
+                        aggregator = new DelegateAggregator<int, double, Int32ToDoubleAccumulator<double, DC.UB>>();
                         break;
                     case TypeCode.Double:
-                        aggregator = new EB<double, double, DC.UB>();
+                        aggregator = new DelegateAggregator<double, double, DC.UB>();
                         break;
                     case TypeCode.Single:
-                        aggregator = new EB<float, double, AB<double, DC.UB>>();
+                        aggregator = new DelegateAggregator<float, double, SingleToDoubleAccumulator<double, DC.UB>>();
                         break;
                     default:
                         // Types without a specialization return false with a null aggregator.
@@ -2864,13 +2864,13 @@ namespace Extreme.Collections
                 {
                     case TypeCode.Double:
                         // Int32 and Single inputs are adapted onto the double accumulator.
-                        aggregator = new MB<double, double, DC.AC>();
+                        aggregator = new DelegateAggregator2<double, double, DC.AC>();
                         break;
                     case TypeCode.Int32:
-                        aggregator = new MB<int, double, GB<double, DC.AC>>();
+                        aggregator = new DelegateAggregator2<int, double, Int32ToDoubleAccumulator2<double, DC.AC>>();
                         break;
                     case TypeCode.Single:
-                        aggregator = new MB<float, double, IB<double, DC.AC>>();
+                        aggregator = new DelegateAggregator2<float, double, SingleToDoubleAccumulator2<double, DC.AC>>();
                         break;
                     default:
                         aggregator = null;
@@ -2901,13 +2901,13 @@ namespace Extreme.Collections
                 switch (Type.GetTypeCode(type))
                 {
                     case TypeCode.Double:
-                        aggregator = new MB<double, double, DC.XB>();
+                        aggregator = new DelegateAggregator2<double, double, DC.XB>();
                         break;
                     case TypeCode.Int32:
-                        aggregator = new MB<int, double, GB<double, DC.XB>>();
+                        aggregator = new DelegateAggregator2<int, double, Int32ToDoubleAccumulator2<double, DC.XB>>();
                         break;
                     case TypeCode.Single:
-                        aggregator = new MB<float, double, IB<double, DC.XB>>();
+                        aggregator = new DelegateAggregator2<float, double, SingleToDoubleAccumulator2<double, DC.XB>>();
                         break;
                     case TypeCode.Decimal:
                         if (_fd == null)
@@ -2917,14 +2917,14 @@ namespace Extreme.Collections
                         }
                         // Decimal input uses its own accumulator together with a square-root
                         // delegate.
-                        aggregator = new MB<decimal, double, DC.YB>(_fd);
+                        aggregator = new DelegateAggregator2<decimal, double, DC.YB>(_fd);
                         break;
                     default:
                         // Other types get an accumulator and aggregator closed over them by
                         // reflection, plus a compiled square-root delegate built from an
                         // expression tree.
                         Type typeAccum = typeof (DC.ZB<>).MakeGenericType(type);
-                        Type aggregatorType = typeof (MB<,,>)
+                        Type aggregatorType = typeof (DelegateAggregator2<,,>)
                             .MakeGenericType(type, typeof (double), typeAccum);
 
                         ParameterExpression x
@@ -2972,7 +2972,7 @@ namespace Extreme.Collections
                         }
                         // Weighted standard deviation uses the same accumulator as
                         // WeightedVariance and applies Math.Sqrt to its result.
-                        aggregator = new MB<double, double, DC.AC>(_fd1);
+                        aggregator = new DelegateAggregator2<double, double, DC.AC>(_fd1);
                         break;
                     case TypeCode.Int32:
                         if (_fd2 == null)
@@ -2980,7 +2980,7 @@ namespace Extreme.Collections
                             Func<double, double> f = z => Math.Sqrt(z);
                             _fd2 = f;
                         }
-                        aggregator = new MB<int, double, GB<double, DC.AC>>(_fd2);
+                        aggregator = new DelegateAggregator2<int, double, Int32ToDoubleAccumulator2<double, DC.AC>>(_fd2);
                         break;
                     case TypeCode.Single:
                         if (_fd3 == null)
@@ -2988,7 +2988,7 @@ namespace Extreme.Collections
                             Func<double, double> f = z => Math.Sqrt(z);
                             _fd3 = f;
                         }
-                        aggregator = new MB<float, double, IB<double, DC.AC>>(_fd3);
+                        aggregator = new DelegateAggregator2<float, double, SingleToDoubleAccumulator2<double, DC.AC>>(_fd3);
                         break;
                     case TypeCode.Decimal:
                         if (_fd4 == null)
@@ -2996,7 +2996,7 @@ namespace Extreme.Collections
                             Func<double, double> f = z => Math.Sqrt((double) z);
                             _fd4 = f;
                         }
-                        aggregator = new MB<decimal, double,
+                        aggregator = new DelegateAggregator2<decimal, double,
                             DC.BC>(_fd4);
                         break;
                     default:
@@ -3004,7 +3004,7 @@ namespace Extreme.Collections
                         // Math.Sqrt delegate is passed in. A type that violates the generic
                         // constraints makes MakeGenericType throw.
                         Type typeAccum = typeof (DC.CC<>).MakeGenericType(type);
-                        Type aggregatorType = typeof (MB<,,>)
+                        Type aggregatorType = typeof (DelegateAggregator2<,,>)
                             .MakeGenericType(type, typeof (double), typeAccum);
 
                         ParameterExpression x

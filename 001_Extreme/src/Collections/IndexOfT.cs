@@ -74,13 +74,13 @@ namespace Extreme.Collections
         /// <summary>
         /// Returns the position of each of the keys, -1 for a key that is not in the index.
         /// </summary>
-        public int[] Lookup(IList<T> keys)
+        public int[] Lookup(IEnumerable<T> keys)
         {
             ArgumentCheck.NotNull(keys, "keys");
-            var result = new int[keys.Count];
-            for (int i = 0; i < result.Length; i++)
-                result[i] = Lookup(keys[i]);
-            return result;
+            var result = new List<int>();
+            foreach (var key in keys)
+                result.Add(Lookup(key));
+            return result.ToArray();
         }
 
         /// <summary>

@@ -359,7 +359,7 @@ namespace Extreme.Mathematics.Generic
 		/// </summary>
 		public Vector<U> AggregateColumns<U>(Func<Vector<T>, U> aggregator)
 		{
-			return AggregateColumns(new AggregatorGroup<U>.VD<T>(aggregator));
+			return AggregateColumns(new AggregatorGroup<U>.FunctionAggregatorGroup<T>(aggregator));
 		}
 
         /// <summary>
@@ -380,7 +380,7 @@ namespace Extreme.Mathematics.Generic
             // the distinct values of type T.
             var grouping = Grouping.Group((IList<T>)GetColumn(position));
             return AggregateColumnsBy<U>((IGrouping)grouping,
-                new AggregatorGroup<U>.VD<T>(aggregator));
+                new AggregatorGroup<U>.FunctionAggregatorGroup<T>(aggregator));
         }
 
         public Matrix<U> AggregateColumnsBy<C, U>(C groupingColumnKey, AggregatorGroup<U> aggregator)
@@ -432,7 +432,7 @@ namespace Extreme.Mathematics.Generic
 
 		public Vector<U> AggregateRows<U>(Func<Vector<T>, U> aggregator)
 		{
-			return AggregateRows(new AggregatorGroup<U>.VD<T>(aggregator));
+			return AggregateRows(new AggregatorGroup<U>.FunctionAggregatorGroup<T>(aggregator));
 		}
 
         /// <summary>
@@ -449,7 +449,7 @@ namespace Extreme.Mathematics.Generic
 
             var grouping = Grouping.Group((IList<T>)GetRow(position));
             return AggregateRowsBy<U>((IGrouping)grouping,
-                new AggregatorGroup<U>.VD<T>(aggregator));
+                new AggregatorGroup<U>.FunctionAggregatorGroup<T>(aggregator));
         }
 
         public Matrix<U> AggregateRowsBy<C, U>(C groupingRowKey, AggregatorGroup<U> aggregator)
