@@ -8,23 +8,17 @@ namespace Extreme.Mathematics
     public static class DecimalMath
     {
         /// <summary>
-        /// Returns the square root of a decimal number.
+        /// Returns the square root of a non-negative decimal to decimal precision: the double
+        /// square root refined by Newton steps.
         /// </summary>
-        /// <param name="value">A non-negative number.</param>
-        /// <returns>The square root of <paramref name="value"/>.</returns>
         public static decimal Sqrt(decimal value)
         {
-            if (value < 0)
-                throw new ArgumentOutOfRangeException("value");
-            if (value == 0)
-                return 0;
-            // Newton's iteration from the double estimate, until it no longer changes.
+            if (value == 0m) return 0m;
             decimal x = (decimal)Math.Sqrt((double)value);
-            for (int i = 0; i < 10; i++)
+            for (int i = 0; i < 4; i++)
             {
-                decimal next = (x + value / x) / 2;
-                if (next == x)
-                    break;
+                decimal next = (x + value / x) / 2m;
+                if (next == x) break;
                 x = next;
             }
             return x;

@@ -35,7 +35,6 @@ Partial Public NotInheritable Class PanelFrm
         Me.Menu_Window = New System.Windows.Forms.ToolStripMenuItem()
         Me.Menu_Help = New System.Windows.Forms.ToolStripMenuItem()
         Me.Menu_UpdateNotes = New System.Windows.Forms.ToolStripMenuItem()
-        Me.MenuSpacer = New System.Windows.Forms.ToolStripSeparator()
         Me.Menu_File_New = New System.Windows.Forms.ToolStripMenuItem()
         Me.Menu_File_Open = New System.Windows.Forms.ToolStripMenuItem()
         Me.Menu_File_Close = New System.Windows.Forms.ToolStripMenuItem()
@@ -565,6 +564,7 @@ Partial Public NotInheritable Class PanelFrm
         Me.ToolStripMenuItem37 = New System.Windows.Forms.ToolStripSeparator()
         Me.P_070_MHTest_2 = New System.Windows.Forms.ToolStripMenuItem()
         Me.P_083_Probit_1 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.MenuSpacer = New System.Windows.Forms.ToolStripSeparator()
         Me.P_186_TolInt_3 = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripSeparator129 = New System.Windows.Forms.ToolStripSeparator()
         Me.P_139_SurvParmConvTool_2 = New System.Windows.Forms.ToolStripMenuItem()
@@ -1163,7 +1163,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'MenuPanel
         '
-        Me.MenuPanel.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_Panel_Calculate, Me.ToolStripMenuItem53, Me.ToolStripMenuItem57, Me.Menu_Run_Abort, Me.MnuCalculateTextOut})
+        Me.MenuPanel.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_Panel_Calculate, Me.ToolStripMenuItem53, Me.ToolStripMenuItem57, Me.Menu_Run_Abort, Me.MenuSpacer, Me.MnuCalculateTextOut})
         Me.MenuPanel.Name = "MenuPanel"
         Me.MenuPanel.Size = New System.Drawing.Size(82, 20)
         Me.MenuPanel.Text = "&MenuPanel"
@@ -1214,11 +1214,6 @@ Partial Public NotInheritable Class PanelFrm
         Me.Menu_UpdateNotes.Name = "Menu_UpdateNotes"
         Me.Menu_UpdateNotes.Size = New System.Drawing.Size(96, 20)
         Me.Menu_UpdateNotes.Text = "&UpdateNotes"
-        '
-        'MenuSpacer
-        '
-        Me.MenuSpacer.Name = "MenuSpacer"
-        Me.MenuSpacer.Size = New System.Drawing.Size(6, 20)
         '
         'Menu_File_New
         '
@@ -4320,6 +4315,11 @@ Partial Public NotInheritable Class PanelFrm
         Me.P_083_Probit_1.Size = New System.Drawing.Size(180, 22)
         Me.P_083_Probit_1.Text = "Probit"
         '
+        'MenuSpacer
+        '
+        Me.MenuSpacer.Name = "MenuSpacer"
+        Me.MenuSpacer.Size = New System.Drawing.Size(177, 6)
+        '
         'P_186_TolInt_3
         '
         Me.P_186_TolInt_3.Name = "P_186_TolInt_3"
@@ -6607,12 +6607,12 @@ Partial Public NotInheritable Class PanelFrm
         '
         Me.SplitContainerTabs.Panel1.Controls.Add(Me.SplitContainerNC1)
         Me.SplitContainerTabs.Panel2.Controls.Add(Me.PanelCurved_HelpCenter)
+        Me.SplitContainerTabs.Location = New System.Drawing.Point(0, 0)
+        Me.SplitContainerTabs.Size = New System.Drawing.Size(1130, 780)
         Me.SplitContainerTabs.Dock = System.Windows.Forms.DockStyle.Fill
         Me.SplitContainerTabs.Orientation = System.Windows.Forms.Orientation.Vertical
         Me.SplitContainerTabs.SplitterDistance = 654
-        Me.SplitContainerTabs.Location = New System.Drawing.Point(0, 0)
         Me.SplitContainerTabs.Name = "SplitContainerTabs"
-        Me.SplitContainerTabs.Size = New System.Drawing.Size(200, 100)
         Me.SplitContainerTabs.TabIndex = 3
         '
         'SidePanel
@@ -6647,7 +6647,7 @@ Partial Public NotInheritable Class PanelFrm
         '
         'MenuBar
         '
-        Me.MenuBar.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_File, Me.Menu_Edit, Me.Menu_View, Me.MenuPanel, Me.Menu_Analysis, Me.Menu_Graphics, Me.Menu_Tools, Me.Menu_Tracing, Me.Menu_Window, Me.Menu_Help, Me.Menu_UpdateNotes, Me.MenuSpacer})
+        Me.MenuBar.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_File, Me.Menu_Edit, Me.Menu_View, Me.MenuPanel, Me.Menu_Analysis, Me.Menu_Graphics, Me.Menu_Tools, Me.Menu_Tracing, Me.Menu_Window, Me.Menu_Help, Me.Menu_UpdateNotes})
         Me.MenuBar.Location = New System.Drawing.Point(0, 0)
         Me.MenuBar.Name = "MenuBar"
         Me.MenuBar.Size = New System.Drawing.Size(1130, 24)
@@ -6662,11 +6662,11 @@ Partial Public NotInheritable Class PanelFrm
         '
         Me.SplitContainerNC1.Panel1.Controls.Add(Me.CategoryTab)
         Me.SplitContainerNC1.Panel2.Controls.Add(Me.SplitContainer1)
+        Me.SplitContainerNC1.Location = New System.Drawing.Point(0, 0)
+        Me.SplitContainerNC1.Size = New System.Drawing.Size(654, 780)
         Me.SplitContainerNC1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.SplitContainerNC1.SplitterDistance = 304
-        Me.SplitContainerNC1.Location = New System.Drawing.Point(0, 0)
         Me.SplitContainerNC1.Name = "SplitContainerNC1"
-        Me.SplitContainerNC1.Size = New System.Drawing.Size(200, 100)
         Me.SplitContainerNC1.TabIndex = 0
         '
         'PanelCurved_HelpCenter
@@ -6685,11 +6685,11 @@ Partial Public NotInheritable Class PanelFrm
         Me.CategoryTab.Panel1.Controls.Add(Me.TabButtonBackPanel)
         Me.CategoryTab.Panel1.Controls.Add(Me.Panel_TabControlBack)
         Me.CategoryTab.Panel2.Controls.Add(Me.CategoryTitlePanel)
+        Me.CategoryTab.Location = New System.Drawing.Point(0, 0)
+        Me.CategoryTab.Size = New System.Drawing.Size(304, 780)
         Me.CategoryTab.Dock = System.Windows.Forms.DockStyle.Fill
         Me.CategoryTab.Orientation = System.Windows.Forms.Orientation.Horizontal
-        Me.CategoryTab.Location = New System.Drawing.Point(0, 0)
         Me.CategoryTab.Name = "CategoryTab"
-        Me.CategoryTab.Size = New System.Drawing.Size(200, 100)
         Me.CategoryTab.TabIndex = 0
         '
         'SplitContainer1
@@ -6706,11 +6706,11 @@ Partial Public NotInheritable Class PanelFrm
         Me.SplitContainer1.Panel2.Controls.Add(Me.c1ExcelBook1)
         Me.SplitContainer1.Panel2.Controls.Add(Me.C1TabControl)
         Me.SplitContainer1.Panel2.Controls.Add(Me.Panel_RunButton)
+        Me.SplitContainer1.Location = New System.Drawing.Point(0, 0)
+        Me.SplitContainer1.Size = New System.Drawing.Size(346, 780)
         Me.SplitContainer1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.SplitContainer1.Orientation = System.Windows.Forms.Orientation.Horizontal
-        Me.SplitContainer1.Location = New System.Drawing.Point(0, 0)
         Me.SplitContainer1.Name = "SplitContainer1"
-        Me.SplitContainer1.Size = New System.Drawing.Size(200, 100)
         Me.SplitContainer1.TabIndex = 0
         '
         'TabButtonBackPanel
