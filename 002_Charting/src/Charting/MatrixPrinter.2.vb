@@ -349,7 +349,7 @@ Partial Module MatrixPrinter
 		numCols = data.GetUpperBound(1)
 		Dim holdData(numRows, numCols) As Object
 
-		graphicsOut = Tolerances.EditorHost.CreateGraphics
+		graphicsOut = ReportSettings.EditorHost.CreateGraphics
 		boldFont = New System.Drawing.Font(Tolerances.DefaultFont.Font.FontName, CSng(Tolerances.DefaultFont.Font.Size), System.Drawing.FontStyle.Bold)
 		regularFont = New System.Drawing.Font(Tolerances.DefaultFont.Font.FontName, CSng(Tolerances.DefaultFont.Font.Size), System.Drawing.FontStyle.Regular)
 

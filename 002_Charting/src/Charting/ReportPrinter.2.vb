@@ -291,10 +291,10 @@ Partial Module ReportPrinter
         Dim cell As PlotData.Cell3
         ' All items share one cell built from the report's bold flag, the default font and the
         ' current text color.
-        cell.FontInfo.Bold = report.Bold
-        cell.FontInfo.FontName = DefaultFont.Font.FontName
-        cell.FontInfo.Size = DefaultFont.Font.Size
-        cell.ForeColor = System.Drawing.Color.FromName(TextColorName)
+        cell.Font.Bold = report.Bold
+        cell.Font.FontName = DefaultFont.Font.FontName
+        cell.Font.Size = DefaultFont.Font.Size
+        cell.Color = System.Drawing.Color.FromName(TextColorName)
         last = values.GetUpperBound(0) '9/25/98
         For index As Integer = 1 To last - 1
             ' text starts as Nothing, which += treats as an empty string.

@@ -111,33 +111,33 @@ Partial Module ReportPrinter
 		Dim MyStr As String
 
 		MyStr = FormatValue(t1, CInt(a1.Decimals)) & vbCrLf
-		Tolerances.EditorHost.WriteNewLineColor(13, MyStr, a1.Color, a1.Bold)
+		ReportSettings.EditorHost.WriteNewLineColor(13, MyStr, a1.Color, a1.Bold)
 		MyStr = FormatValue(t2, CInt(e1.Decimals)) & vbCrLf
-		Tolerances.EditorHost.WriteNewLineColor(13, MyStr, e1.Color, e1.Bold)
+		ReportSettings.EditorHost.WriteNewLineColor(13, MyStr, e1.Color, e1.Bold)
 		MyStr = FormatValue(t3, CInt(A3.Decimals)) & vbCrLf
-		Tolerances.EditorHost.WriteNewLineColor(13, MyStr, A3.Color, A3.Bold)
+		ReportSettings.EditorHost.WriteNewLineColor(13, MyStr, A3.Color, A3.Bold)
 		MyStr = FormatValue(t4, CInt(a4.Decimals)) & vbCrLf
-		Tolerances.EditorHost.WriteNewLineColor(13, MyStr, a4.Color, a4.Bold)
+		ReportSettings.EditorHost.WriteNewLineColor(13, MyStr, a4.Color, a4.Bold)
 		MyStr = FormatValue(t5, CInt(t6.Decimals)) & vbCrLf
-		Tolerances.EditorHost.WriteNewLineColor(13, MyStr, t6.Color, t6.Bold)
+		ReportSettings.EditorHost.WriteNewLineColor(13, MyStr, t6.Color, t6.Bold)
 		MyStr = FormatValue(t7, CInt(t8.Decimals)) & vbCrLf
-		Tolerances.EditorHost.WriteNewLineColor(13, MyStr, t8.Color, t8.Bold)
+		ReportSettings.EditorHost.WriteNewLineColor(13, MyStr, t8.Color, t8.Bold)
 		MyStr = FormatValue(t9, CInt(t10.Decimals)) & vbCrLf
-		Tolerances.EditorHost.WriteNewLineColor(13, MyStr, t10.Color, t10.Bold)
+		ReportSettings.EditorHost.WriteNewLineColor(13, MyStr, t10.Color, t10.Bold)
 
 	End Sub
 
 	Private Sub MeasureColumnWidths()
 
 		Dim c As TXTextControl.TableCell
-		Dim ColWidth(Tolerances.EditorHost.textControl1.Tables.GetItem().Columns.Count - 1) As Integer
+		Dim ColWidth(ReportSettings.EditorHost.textControl1.Tables.GetItem().Columns.Count - 1) As Integer
 		Dim CellWidth As Integer
 		Dim LineNum As Integer
-		For Each c In Tolerances.EditorHost.textControl1.Tables.GetItem().Cells
+		For Each c In ReportSettings.EditorHost.textControl1.Tables.GetItem().Cells
 			CellWidth = 0
 			For LineNum = c.Start To c.Start + c.Length - 1
-				If Tolerances.EditorHost.textControl1.Lines.GetItem(LineNum).TextBounds.Width > CellWidth Then
-					CellWidth = Tolerances.EditorHost.textControl1.Lines.GetItem(LineNum).TextBounds.Width
+				If ReportSettings.EditorHost.textControl1.Lines.GetItem(LineNum).TextBounds.Width > CellWidth Then
+					CellWidth = ReportSettings.EditorHost.textControl1.Lines.GetItem(LineNum).TextBounds.Width
 				End If
 			Next LineNum
 			If CellWidth > ColWidth.GetValue(c.Column - 1) Then ColWidth.SetValue(CellWidth, c.Column - 1)
@@ -162,8 +162,8 @@ Partial Module ReportPrinter
 		For Each c In tbl.Cells
 			CellWidth = 0
 			For LineNum = c.Start To c.Start + c.Length - 1
-				If Tolerances.EditorHost.textControl1.Lines.GetItem(LineNum).TextBounds.Width > CellWidth Then
-					CellWidth = Tolerances.EditorHost.textControl1.Lines.GetItem(LineNum).TextBounds.Width
+				If ReportSettings.EditorHost.textControl1.Lines.GetItem(LineNum).TextBounds.Width > CellWidth Then
+					CellWidth = ReportSettings.EditorHost.textControl1.Lines.GetItem(LineNum).TextBounds.Width
 				End If
 			Next LineNum
 			' c.Column is 1-based and ColWidth is 0-based, hence the -1.
@@ -191,7 +191,7 @@ Partial Module ReportPrinter
 		Dim tbl As Table
 		Dim RowIdx, ColIdx As Integer
 
-		With Tolerances.EditorHost.textControl1
+		With ReportSettings.EditorHost.textControl1
 
 			Dim discard As Boolean = .Tables.Add(MatPrint.NumRows + 3, MatPrint.NumColumns + 3, NumTbls)
 			.Tables.GridLines = False
@@ -209,13 +209,13 @@ Partial Module ReportPrinter
 				.HeadersAndFooters.GetItem(TXTextControl.HeaderFooterType.FirstPageHeader).Paragraphs.GetItem(1).Format.Alignment = TXTextControl.HorizontalAlignment.Center
 			End If
 		End With
-		tbl = Tolerances.EditorHost.textControl1.Tables.GetItem(NumTbls)
+		tbl = ReportSettings.EditorHost.textControl1.Tables.GetItem(NumTbls)
 
 		'Spreadsheet column headings (text lines up against right side of col)
 		With tbl
 			.Select()
-			Tolerances.EditorHost.textControl1.Selection.Bold = False
-			Tolerances.EditorHost.textControl1.Selection.Length = 0
+			ReportSettings.EditorHost.textControl1.Selection.Bold = False
+			ReportSettings.EditorHost.textControl1.Selection.Length = 0
 			.Cells.GetItem(1, 2).Text = MatPrint.ColumnHeading
 
 			'Columnheadings for this part:
@@ -227,7 +227,7 @@ Partial Module ReportPrinter
 				.Rows.GetItem(RowIdx + 1).CellFormat.TopBorderWidth = 1
 				.Rows.GetItem(RowIdx + 1).CellFormat.TopBorderColor = System.Drawing.Color.Black
 				.Rows.GetItem(RowIdx + 1).Select()
-				Tolerances.EditorHost.textControl1.Selection.ParagraphFormat.Alignment = TXTextControl.HorizontalAlignment.Right
+				ReportSettings.EditorHost.textControl1.Selection.ParagraphFormat.Alignment = TXTextControl.HorizontalAlignment.Right
 
 				For ColIdx = 1 To MatPrint.NumColumns + 2
 					.Cells.GetItem(RowIdx + 1, ColIdx).Text = ValAry(RowIdx, ColIdx - 1)
@@ -241,7 +241,7 @@ Partial Module ReportPrinter
 		' The extra last column gets no data and is collapsed to zero width.
 		tbl.Columns.GetItem(MatPrint.NumColumns + 3).Width = 0
 
-		With Tolerances.EditorHost.textControl1
+		With ReportSettings.EditorHost.textControl1
 			tbl.Rows.GetItem(1).IsHeader = True
 			tbl.Rows.GetItem(1).MinimumHeight = 400
 			tbl.Rows.GetItem(1).CellFormat.BackColor = System.Drawing.Color.WhiteSmoke
@@ -314,7 +314,7 @@ Partial Module ReportPrinter
 	Public Sub AppendFormattedText(ByVal Linestr As String, ByVal sSfx As PlotData.Cell3, Optional ByVal NewLine As Boolean = True)
 		' Writes the character string at the position of the cursor.
 		If Tolerances.HasStarted Then
-			With Tolerances.EditorHost.textControl1.Selection
+			With ReportSettings.EditorHost.textControl1.Selection
 				If sSfx.Font.Bold <> Tolerances.LastBold Then
 					.Bold = (sSfx.Font.Bold <> 0)
 					Tolerances.LastBold = sSfx.Font.Bold
@@ -338,7 +338,7 @@ Partial Module ReportPrinter
 		Else
 			' On the first call, all properties are set regardless of the cache, which starts the
 			' cache off.
-			With Tolerances.EditorHost.textControl1.Selection
+			With ReportSettings.EditorHost.textControl1.Selection
 				.Bold = (sSfx.Font.Bold <> 0)
 				Tolerances.LastBold = sSfx.Font.Bold
 				.ForeColor = sSfx.Color

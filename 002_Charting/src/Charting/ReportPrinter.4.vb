@@ -7,53 +7,53 @@ Partial Module ReportPrinter
         ' attributes that differ. The first call sets every attribute so the cache starts out
         ' matching the selection.
         If Tolerances.HasStarted Then
-            With Tolerances.EditorHost.textControl1.Selection
-                If Not cell.FontInfo.Bold = Tolerances.LastBold Then
-                    .Bold = CBool(cell.FontInfo.Bold)
-                    Tolerances.LastBold = cell.FontInfo.Bold
+            With ReportSettings.EditorHost.textControl1.Selection
+                If Not cell.Font.Bold = Tolerances.LastBold Then
+                    .Bold = CBool(cell.Font.Bold)
+                    Tolerances.LastBold = cell.Font.Bold
                 End If
-                If Not cell.FontInfo.Underline = Tolerances.LastUnderline Then
+                If Not cell.Font.Underline = Tolerances.LastUnderline Then
                     ' -1 is the VB True value, so only -1 gives a single underline and any other
                     ' value clears it.
-                    If cell.FontInfo.Underline = -1 Then
+                    If cell.Font.Underline = -1 Then
                         .Underline = TXTextControl.FontUnderlineStyle.Single
                     Else
                         .Underline = TXTextControl.FontUnderlineStyle.None
                     End If
-                    Tolerances.LastUnderline = cell.FontInfo.Underline
+                    Tolerances.LastUnderline = cell.Font.Underline
                 End If
-                If Not cell.TextColor = Tolerances.LastColor Then
-                    .ForeColor = cell.TextColor
-                    Tolerances.LastColor = cell.TextColor
+                If Not cell.Color = Tolerances.LastColor Then
+                    .ForeColor = cell.Color
+                    Tolerances.LastColor = cell.Color
                 End If
-                If cell.FontInfo.FontName <> Tolerances.LastFontName Then
-                    .FontName = cell.FontInfo.FontName
-                    Tolerances.LastFontName = cell.FontInfo.FontName
+                If cell.Font.FontName <> Tolerances.LastFontName Then
+                    .FontName = cell.Font.FontName
+                    Tolerances.LastFontName = cell.Font.FontName
                 End If
-                If cell.FontInfo.Size <> Tolerances.LastFontSize Then
+                If cell.Font.Size <> Tolerances.LastFontSize Then
                     ' TX Text Control takes font size in twips, 20 per point, so a 10 point cell
                     ' becomes 200.
-                    .FontSize = cell.FontInfo.Size * 20
-                    Tolerances.LastFontSize = cell.FontInfo.Size
+                    .FontSize = cell.Font.Size * 20
+                    Tolerances.LastFontSize = cell.Font.Size
                 End If
                 .Text = text
             End With
         Else
-            With Tolerances.EditorHost.textControl1.Selection
-                .Bold = CBool(cell.FontInfo.Bold)
-                Tolerances.LastBold = cell.FontInfo.Bold
-                If cell.FontInfo.Underline = -1 Then
+            With ReportSettings.EditorHost.textControl1.Selection
+                .Bold = CBool(cell.Font.Bold)
+                Tolerances.LastBold = cell.Font.Bold
+                If cell.Font.Underline = -1 Then
                     .Underline = TXTextControl.FontUnderlineStyle.Single
                 Else
                     .Underline = TXTextControl.FontUnderlineStyle.None
                 End If
-                Tolerances.LastUnderline = cell.FontInfo.Underline
-                .ForeColor = cell.TextColor
-                Tolerances.LastColor = cell.TextColor
-                .FontName = cell.FontInfo.FontName
-                Tolerances.LastFontName = cell.FontInfo.FontName
-                .FontSize = cell.FontInfo.Size * 20
-                Tolerances.LastFontSize = cell.FontInfo.Size
+                Tolerances.LastUnderline = cell.Font.Underline
+                .ForeColor = cell.Color
+                Tolerances.LastColor = cell.Color
+                .FontName = cell.Font.FontName
+                Tolerances.LastFontName = cell.Font.FontName
+                .FontSize = cell.Font.Size * 20
+                Tolerances.LastFontSize = cell.Font.Size
                 .Text = text
             End With
             Tolerances.HasStarted = True
@@ -79,15 +79,15 @@ Partial Module ReportPrinter
             Dim targetField As New TXTextControl.DocumentTarget(ResourceStrings.GetString(93576) & tstr & currentTime)
             ' The tree shows the trimmed title, and the node key is the unique target name.
             targetField.Name = tstr
-            Dim ip As Integer = Tolerances.EditorHost.textControl1.InputPosition.TextPosition
+            Dim ip As Integer = ReportSettings.EditorHost.textControl1.InputPosition.TextPosition
 
             ' The target is added one character back from the input position, inside the heading
             ' just written, and the input position is then put back so later text follows the
             ' heading.
-            Tolerances.EditorHost.textControl1.InputPosition = New TXTextControl.InputPosition(ip - 1)
-            Dim added As Boolean = Tolerances.EditorHost.textControl1.DocumentTargets.Add(targetField)
+            ReportSettings.EditorHost.textControl1.InputPosition = New TXTextControl.InputPosition(ip - 1)
+            Dim added As Boolean = ReportSettings.EditorHost.textControl1.DocumentTargets.Add(targetField)
 
-            Tolerances.EditorHost.textControl1.InputPosition = New TXTextControl.InputPosition(ip)
+            ReportSettings.EditorHost.textControl1.InputPosition = New TXTextControl.InputPosition(ip)
 
             Dim node As New TreeNode
             node.Text = targetField.Name
@@ -96,20 +96,20 @@ Partial Module ReportPrinter
 
             ' The bookmark goes under the last top-level node, so the tree must already hold at
             ' least one root node.
-            Dim ind As Integer = Tolerances.EditorHost.GetBookmarksTree.Nodes(Tolerances.EditorHost.GetBookmarksTree.Nodes.Count - 1).Nodes.Add(node)
+            Dim ind As Integer = ReportSettings.EditorHost.GetBookmarksTree.Nodes(ReportSettings.EditorHost.GetBookmarksTree.Nodes.Count - 1).Nodes.Add(node)
 
-            If Tolerances.EditorHost.GetBookmarksTree.Nodes(Tolerances.EditorHost.GetBookmarksTree.Nodes.Count - 1).IsExpanded = True Then
+            If ReportSettings.EditorHost.GetBookmarksTree.Nodes(ReportSettings.EditorHost.GetBookmarksTree.Nodes.Count - 1).IsExpanded = True Then
             Else
-                Tolerances.EditorHost.GetBookmarksTree.Nodes(Tolerances.EditorHost.GetBookmarksTree.Nodes.Count - 1).Expand()
+                ReportSettings.EditorHost.GetBookmarksTree.Nodes(ReportSettings.EditorHost.GetBookmarksTree.Nodes.Count - 1).Expand()
             End If
             ''Add doc target to the previous targets
-            If Tolerances.EditorHost.PreviousTargets Is Nothing Then
+            If ReportSettings.EditorHost.PreviousTargets Is Nothing Then
                 ' One entry is added per target, in insertion order. ReDim Preserve copies the
                 ' whole array on each addition.
-                Tolerances.EditorHost.PreviousTargets = New String(0) {targetField.TargetName}
+                ReportSettings.EditorHost.PreviousTargets = New String(0) {targetField.TargetName}
             Else
-                ReDim Preserve Tolerances.EditorHost.PreviousTargets(Tolerances.EditorHost.PreviousTargets.Length)
-                Tolerances.EditorHost.PreviousTargets(Tolerances.EditorHost.PreviousTargets.Length - 1) = targetField.TargetName
+                ReDim Preserve ReportSettings.EditorHost.PreviousTargets(ReportSettings.EditorHost.PreviousTargets.Length)
+                ReportSettings.EditorHost.PreviousTargets(ReportSettings.EditorHost.PreviousTargets.Length - 1) = targetField.TargetName
             End If
         End If
     End Sub
@@ -130,8 +130,8 @@ Partial Module ReportPrinter
                 text = ReportPrinter.FormatValue(value, precision) & ResourceStrings.GetString(509393)
         End Select
 
-        cell.FontInfo.Bold = style.Bold
-        cell.FontInfo.Italics = style.Italics
+        cell.Font.Bold = style.Bold
+        cell.Font.Italics = style.Italics
 
         Call ReportPrinter.WriteSegmentText(text, cell, position >= 2)
 
@@ -148,9 +148,9 @@ Partial Module ReportPrinter
 
                 Dim headingCell As PlotData.Cell3
 
-                headingCell.FontInfo.Bold = style.Bold
-                headingCell.FontInfo.Italics = style.Italics
-                headingCell.FontInfo.Underline = style.Underline
+                headingCell.Font.Bold = style.Bold
+                headingCell.Font.Italics = style.Italics
+                headingCell.Font.Underline = style.Underline
 
                 buffer &= ReportPrinter.FormatValue(value, precision) & ResourceStrings.GetString(509393)
 
@@ -158,8 +158,8 @@ Partial Module ReportPrinter
                 ' The underline is cleared in the cache, the cell and the selection together, so
                 ' the next formatted write does not carry the underline on.
                 Tolerances.LastUnderline = 0
-                headingCell.FontInfo.Underline = 0
-                Tolerances.EditorHost.textControl1.Selection.Underline = TXTextControl.FontUnderlineStyle.None
+                headingCell.Font.Underline = 0
+                ReportSettings.EditorHost.textControl1.Selection.Underline = TXTextControl.FontUnderlineStyle.None
 
                 ' Once a heading or subheading has been written, the buffer is emptied. Plain
                 ' segments only add to it.
@@ -168,17 +168,17 @@ Partial Module ReportPrinter
             Case ReportPrinter.SegmentKind.Subheading
                 Dim subheadingCell As PlotData.Cell3
 
-                subheadingCell.FontInfo.Bold = style.Bold
-                subheadingCell.FontInfo.Italics = style.Italics
-                subheadingCell.FontInfo.Underline = style.Underline
+                subheadingCell.Font.Bold = style.Bold
+                subheadingCell.Font.Italics = style.Italics
+                subheadingCell.Font.Underline = style.Underline
 
                 buffer &= ReportPrinter.FormatValue(value, precision)
 
                 ReportPrinter.WriteUnderlinedText(buffer, subheadingCell, False)
 
                 Tolerances.LastUnderline = 0
-                subheadingCell.FontInfo.Underline = 0
-                Tolerances.EditorHost.textControl1.Selection.Underline = TXTextControl.FontUnderlineStyle.None
+                subheadingCell.Font.Underline = 0
+                ReportSettings.EditorHost.textControl1.Selection.Underline = TXTextControl.FontUnderlineStyle.None
 
                 ' The separator is written after the underline is switched off, so it is never
                 ' underlined.
@@ -205,8 +205,8 @@ Partial Module ReportPrinter
 
                 Dim cell As PlotData.Cell3
 
-                cell.FontInfo.Bold = style.Bold
-                cell.FontInfo.Italics = style.Italics
+                cell.Font.Bold = style.Bold
+                cell.Font.Italics = style.Italics
 
                 buffer &= ReportPrinter.FormatValue(value, precision) & ResourceStrings.GetString(509393)
 
@@ -216,8 +216,8 @@ Partial Module ReportPrinter
             Case ReportPrinter.SegmentKind.Subheading
                 Dim cell As PlotData.Cell3
 
-                cell.FontInfo.Bold = style.Bold
-                cell.FontInfo.Italics = style.Italics
+                cell.Font.Bold = style.Bold
+                cell.Font.Italics = style.Italics
 
                 buffer &= ReportPrinter.FormatValue(value, precision) & ResourceStrings.GetString(171779)
 

@@ -386,7 +386,7 @@ Partial Module ReportPrinter
             tImageWidth = AppHelpers.ConvertPixelToPoint(meta.Width)
             meta.Dispose()
         End If
-        With Tolerances.EditorHost.textControl1
+        With ReportSettings.EditorHost.textControl1
             PictureMaxMargLeftRight = GetPageTextWidth() - 0.5       ' 显示图片区宽度，
             ' In landscape, PageSize.Width takes the place of the page height when the margins are
             ' subtracted.

@@ -23,7 +23,7 @@ Partial Module ReportPrinter
             index += 1
         Loop While index <= ruler.NumItems
 
-        With Tolerances.EditorHost.textControl1.Selection.ParagraphFormat
+        With ReportSettings.EditorHost.textControl1.Selection.ParagraphFormat
             ' The control receives copies of the buffers, not the local arrays themselves.
             .TabTypes = CType(tabTypes.Clone(), TXTextControl.TabType())
             .TabPositions = CType(positions.Clone(), Integer())

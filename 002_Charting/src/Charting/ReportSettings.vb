@@ -260,7 +260,7 @@ Module ReportSettings
     Public DialogOutcome As Integer
     Public DownloadFlag As Boolean
     Public DPass As Integer
-    Public EditorHost As Integer
+    Public EditorHost As BRAVATRO.OutputFrm
     Public EncodingIndex As Integer
     Public EntryCount As Integer
     Public ErrorCheck As Integer
@@ -358,7 +358,7 @@ Module ReportSettings
     Public NumSymbolGroups As Integer
     Public NumSymbols As Integer
     Public OutputCount As Integer
-    Public OutputForms() As Integer
+    Public OutputForms() As BRAVATRO.OutputFrm
     Public OutputMode As Integer
     Public PageHeaders() As String
     Public PageLimit As Integer
