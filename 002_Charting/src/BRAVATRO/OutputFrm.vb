@@ -12,6 +12,15 @@ Partial Class OutputFrm
     ''' <summary>The names of the document targets written so far, in order.</summary>
     Public PreviousTargets() As String
     Private _sizeMode As DpiScaler.SizeMode
+    ''' <summary>The view the page factors are taken for (0 the page view).</summary>
+    Public ViewMode As Integer
+    ''' <summary>Zoom percent per pixel of width and of height (ReportPrinter.GetDivideFactors).</summary>
+    Public WidthDivide As Double
+    Public HeightDivide As Double
+    ''' <summary>How the page is fitted to the window: 0 not, 1 to its width, 2 whole page.</summary>
+    Public PageFit As Integer
+    ''' <summary>Set when the page format changed, so the fit is taken again.</summary>
+    Public PageFormatChanged As Boolean
 
     Public Sub New(ByVal mode As DpiScaler.SizeMode, ByVal index As Integer)
         InitializeComponent()
@@ -73,6 +82,20 @@ Partial Class OutputFrm
             .ForeColor = color
             .Text = text
         End With
+    End Sub
+
+    ''' <summary>Keeps the fit and, when apply is set, zooms the document to it.</summary>
+    Public Sub SetPageFitState(ByVal fit As Integer, ByVal apply As Boolean)
+        PageFit = fit
+        If Not apply Then Exit Sub
+        Select Case fit
+            Case 1
+                If WidthDivide > 0 Then textControl1.ZoomFactor = CInt(textControl1.Width * WidthDivide)
+            Case 2
+                If WidthDivide > 0 And HeightDivide > 0 Then
+                    textControl1.ZoomFactor = CInt(Math.Min(textControl1.Width * WidthDivide, textControl1.Height * HeightDivide))
+                End If
+        End Select
     End Sub
 
     Public Function GetBookmarksTree() As TreeView

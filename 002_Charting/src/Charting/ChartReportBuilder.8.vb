@@ -39,8 +39,8 @@ Namespace Charting
             Report.TitleRuler = _rulers(6)
             ' Every table below is indexed by GroupIndex, so GroupIndex must be within the bounds
             ' of all the group arrays and of the first dimension of every two-dimensional table.
-            ReportPrinter.BeginTable(Report)
-            ReportPrinter.ApplyRuler(_rulers(1), Report)
+            ReportPrinter.PrintReport(Report)
+            ReportPrinter.ApplyTabsToSelection(_rulers(1), Report)
             AppHelpers.Tick()
 
             ReportPrinter.SetPosition(Report, 1, 1)
@@ -48,14 +48,14 @@ Namespace Charting
             ReportPrinter.WriteLabel(ResourceStrings.GetString(972129) & _inputPath, ResourceStrings.GetString(972129) & _inputPath, 0, Report)
 
             ReportPrinter.AddSection(124, 20, _bandCount, _sectionLists)
-            ReportPrinter.ApplyRuler(_rulers(2), Report)
+            ReportPrinter.ApplyTabsToSelection(_rulers(2), Report)
 
             ReportPrinter.SetPosition(Report, 0, 0)
             ' Numeric cells pass _groupCount after each value, and text cells pass 0.
             ReportPrinter.WriteCell(ResourceStrings.GetString(874858), 0, _noiseIndexes(GroupIndex), _groupCount, Report)
             ReportPrinter.Commit(Report)
 
-            ReportPrinter.ApplyRuler(_rulers(10), Report)
+            ReportPrinter.ApplyTabsToSelection(_rulers(10), Report)
 
             ReportPrinter.SetPosition(Report, 1, 1)
             ReportPrinter.WriteCell(ResourceStrings.GetString(972213), 0, ResourceStrings.GetString(725179), 0, Report)
@@ -102,7 +102,7 @@ Namespace Charting
             ReportPrinter.WriteLabel(ResourceStrings.GetString(972420) & _inputPath, ResourceStrings.GetString(972420) & _inputPath, 0, Report)
 
             ReportPrinter.AddSection(124, 20, _bandCount, _sectionLists)
-            ReportPrinter.ApplyRuler(_rulers(9), Report)
+            ReportPrinter.ApplyTabsToSelection(_rulers(9), Report)
 
             ReportPrinter.SetPosition(Report, 0, 0)
             ReportPrinter.WriteCell(ResourceStrings.GetString(1132165) & _groupIds(GroupIndex) & ResourceStrings.GetString(172067), 0, Report)
@@ -121,7 +121,7 @@ Namespace Charting
             AppHelpers.Tick()
 
             'LIMIT REPORT
-            ReportPrinter.ApplyRuler(_rulers(11), Report)
+            ReportPrinter.ApplyTabsToSelection(_rulers(11), Report)
 
             ReportPrinter.SetPosition(Report, 1, 1)
             Report.FirstSectionTitle = 1

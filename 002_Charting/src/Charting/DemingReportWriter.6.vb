@@ -25,7 +25,7 @@ Namespace Charting
             Else
                 GroupStr = StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.FormatLabel(CStr(Me._regression.GroupingLabels(gr)), False)
             End If
-            ReportPrinter.Put_Para(TitleStr & GroupStr, "", 0, Document)
+            ReportPrinter.WriteLabel(TitleStr & GroupStr, "", 0, Document)
             ReportPrinter.ApplyTabsToSelection(_rulers(5), Document)
             ReportPrinter.SetPosition(Document, 1, 0)
 
@@ -172,7 +172,7 @@ Namespace Charting
             Else
                 GroupStr = StringTable2.GetText(819999) & _groupSeparator & StringTable2.GetText(519221) & FormatHelpers.FormatLabel(CStr(Me._regression.GroupingLabels(gr)), False)
             End If
-            ReportPrinter.Put_Para(TitleStr & GroupStr, "", 0, Document)
+            ReportPrinter.WriteLabel(TitleStr & GroupStr, "", 0, Document)
             ReportPrinter.ApplyTabsToSelection(_rulers(6), Document)
             ReportPrinter.SetPosition(Document, 1, 0)
 

@@ -26,7 +26,7 @@ Partial Friend NotInheritable Class DemingReportWriter
                        FormatHelpers.FormatLabel(CStr(_regression.GroupingLabels(d)), False)
         End If
 
-        ReportPrinter.WriteTitleLine(Title & TitleGrp, "", 0, Document)
+        ReportPrinter.WriteLabel(Title & TitleGrp, "", 0, Document)
 
         ReportPrinter.ApplyTabsToSelection(_rulers(6), Document)
         ReportPrinter.SetPosition(Document, 1, 0)
@@ -123,7 +123,7 @@ Partial Friend NotInheritable Class DemingReportWriter
                        FormatHelpers.FormatLabel(CStr(_regression.GroupingLabels(d)), False)
         End If
 
-        ReportPrinter.WriteTitleLine(Title & TitleGrp, "", 0, Document)
+        ReportPrinter.WriteLabel(Title & TitleGrp, "", 0, Document)
 
         ReportPrinter.ApplyTabsToSelection(_rulers(5), Document)
         ReportPrinter.SetPosition(Document, 1, 0)
@@ -194,7 +194,7 @@ Partial Friend NotInheritable Class DemingReportWriter
         ReportPrinter.ApplyTabsToSelection(_rulers(8), Document)
 
         ReportPrinter.SetPosition(Document, 1, 1)
-        ReportPrinter.WriteTitleLine(ResourceStrings.GetString(546415), "", 0, Document)
+        ReportPrinter.WriteLabel(ResourceStrings.GetString(546415), "", 0, Document)
 
         ReportPrinter.Commit(Document)
 

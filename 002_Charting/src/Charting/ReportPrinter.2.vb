@@ -80,7 +80,7 @@ Partial Module ReportPrinter
             SetPosition(report, 1, 1)
             startCount = LayoutSettings.CurrentCount
             If TitleInfo.Kind = MessageKinds.MessageKind.Online Then
-                WriteNote("Online: " & TitleInfo.OnlineName & " Online Date: " & System.DateTime.FromOADate(TitleInfo.OnlineDate).ToShortDateString & " ", 0, report)
+                WriteText("Online: " & TitleInfo.OnlineName & " Online Date: " & System.DateTime.FromOADate(TitleInfo.OnlineDate).ToShortDateString & " ", 0, report)
                 Commit(report)
             End If
             If CenterTitles = 1 Then
@@ -94,7 +94,7 @@ Partial Module ReportPrinter
                     Next
                     Commit(report)
                 End If
-                WriteHeading(True, report.Ptt.Title, 0, report)
+                AddTitleEntry(True, report.PageTitle.Title, 0, report)
             Else
                 If Len(HeaderLines) > 0 Then
                     count = LineParser.GetColumnCount(HeaderLines, "/", parts)
@@ -104,7 +104,7 @@ Partial Module ReportPrinter
                     Next
                     Commit(report)
                 End If
-                WriteHeading(False, report.Ptt.Title, 0, report)
+                AddTitleEntry(False, report.PageTitle.Title, 0, report)
             End If
             SetPosition(report, 0, 0)
             report.Size = 10
@@ -126,62 +126,62 @@ Partial Module ReportPrinter
             End If
             ' In Visual Basic, Nothing compares equal to "", so > "" is true only for a non-empty
             ' string. A line prints when either half has text.
-            If report.Ptt.Line1a > "" Or report.Ptt.Line1b > "" Then
+            If report.PageTitle.Line1a > "" Or report.PageTitle.Line1b > "" Then
                 If printed = 0 Then Commit(report)
                 printed = 1
                 ' A bold line is bracketed by SetPosition(1,1) and SetPosition(0,0) so the setting
                 ' does not leak into the next line.
-                If report.Ptt.Bold1 Then SetPosition(report, 1, 1)
-                If report.Ptt.Line1b > "" Then
-                    WriteCell(report.Ptt.Line1a, 0, report.Ptt.Line1b, 0, report)
+                If report.PageTitle.Bold1 Then SetPosition(report, 1, 1)
+                If report.PageTitle.Line1b > "" Then
+                    WriteCell(report.PageTitle.Line1a, 0, report.PageTitle.Line1b, 0, report)
                 Else
-                    WriteCell(report.Ptt.Line1a, 0, report)
+                    WriteCell(report.PageTitle.Line1a, 0, report)
                 End If
-                If report.Ptt.Bold1 Then SetPosition(report, 0, 0)
+                If report.PageTitle.Bold1 Then SetPosition(report, 0, 0)
             End If
-            If report.Ptt.Line2a > "" Or report.Ptt.Line2b > "" Then
+            If report.PageTitle.Line2a > "" Or report.PageTitle.Line2b > "" Then
                 If printed = 0 Then Commit(report)
                 printed = 1
-                If report.Ptt.Bold2 Then SetPosition(report, 1, 1)
-                If report.Ptt.Line2b > "" Then
-                    WriteCell(report.Ptt.Line2a, 0, report.Ptt.Line2b, 0, report)
+                If report.PageTitle.Bold2 Then SetPosition(report, 1, 1)
+                If report.PageTitle.Line2b > "" Then
+                    WriteCell(report.PageTitle.Line2a, 0, report.PageTitle.Line2b, 0, report)
                 Else
-                    WriteCell(report.Ptt.Line2a, 0, report)
+                    WriteCell(report.PageTitle.Line2a, 0, report)
                 End If
-                If report.Ptt.Bold2 Then SetPosition(report, 0, 0)
+                If report.PageTitle.Bold2 Then SetPosition(report, 0, 0)
             End If
-            If report.Ptt.Line3a > "" Or report.Ptt.Line3b > "" Then
+            If report.PageTitle.Line3a > "" Or report.PageTitle.Line3b > "" Then
                 If printed = 0 Then Commit(report)
                 printed = 1
-                If report.Ptt.Bold3 Then SetPosition(report, 1, 1)
-                If report.Ptt.Line3b > "" Then
-                    WriteCell(report.Ptt.Line3a, 0, report.Ptt.Line3b, 0, report)
+                If report.PageTitle.Bold3 Then SetPosition(report, 1, 1)
+                If report.PageTitle.Line3b > "" Then
+                    WriteCell(report.PageTitle.Line3a, 0, report.PageTitle.Line3b, 0, report)
                 Else
-                    WriteCell(report.Ptt.Line3a, 0, report)
+                    WriteCell(report.PageTitle.Line3a, 0, report)
                 End If
-                If report.Ptt.Bold3 Then SetPosition(report, 0, 0)
+                If report.PageTitle.Bold3 Then SetPosition(report, 0, 0)
             End If
-            If report.Ptt.Line4a > "" Or report.Ptt.Line4b > "" Then
+            If report.PageTitle.Line4a > "" Or report.PageTitle.Line4b > "" Then
                 If printed = 0 Then Commit(report)
                 printed = 1
-                If report.Ptt.Bold4 Then SetPosition(report, 1, 1)
-                If report.Ptt.Line4b > "" Then
-                    WriteCell(report.Ptt.Line4a, 0, report.Ptt.Line4b, 0, report)
+                If report.PageTitle.Bold4 Then SetPosition(report, 1, 1)
+                If report.PageTitle.Line4b > "" Then
+                    WriteCell(report.PageTitle.Line4a, 0, report.PageTitle.Line4b, 0, report)
                 Else
-                    WriteCell(report.Ptt.Line4a, 0, report)
+                    WriteCell(report.PageTitle.Line4a, 0, report)
                 End If
-                If report.Ptt.Bold4 Then SetPosition(report, 0, 0)
+                If report.PageTitle.Bold4 Then SetPosition(report, 0, 0)
             End If
-            If report.Ptt.Line5a > "" Or report.Ptt.Line5b > "" Then
+            If report.PageTitle.Line5a > "" Or report.PageTitle.Line5b > "" Then
                 If printed = 0 Then Commit(report)
                 printed = 1
-                If report.Ptt.Bold5 Then SetPosition(report, 1, 1)
-                If report.Ptt.Line5b > "" Then
-                    WriteCell(report.Ptt.Line5a, 0, report.Ptt.Line5b, 0, report)
+                If report.PageTitle.Bold5 Then SetPosition(report, 1, 1)
+                If report.PageTitle.Line5b > "" Then
+                    WriteCell(report.PageTitle.Line5a, 0, report.PageTitle.Line5b, 0, report)
                 Else
-                    WriteCell(report.Ptt.Line5a, 0, report)
+                    WriteCell(report.PageTitle.Line5a, 0, report)
                 End If
-                If report.Ptt.Bold5 Then SetPosition(report, 0, 0)
+                If report.PageTitle.Bold5 Then SetPosition(report, 0, 0)
             End If
             If SelectionCache.Level > 0 Then
                 If printed = 0 Then Commit(report)
@@ -207,7 +207,7 @@ Partial Module ReportPrinter
         SetTabStops(ruler, 7, (12 / 24), 3.5, 4.5, 5, 6, 7, 7.9, 0, 1, 1, 1, 1, 1, 1)
         ApplyTabsToSelection(report.TitleRuler, report)
         SetPosition(report, 1, 1)
-        WriteHeading(True, report.Ptt.Title, 0, report)
+        AddTitleEntry(True, report.PageTitle.Title, 0, report)
         SetPosition(report, 0, 0)
         ApplyTabsToSelection(ruler, report)
         ' DateTime.Now is appended using the current culture's default format.

@@ -133,7 +133,7 @@ Partial Module ReportPrinter
         cell.Font.Bold = style.Bold
         cell.Font.Italics = style.Italics
 
-        Call ReportPrinter.WriteSegmentText(text, cell, position >= 2)
+        Call ReportPrinter.AppendFormattedText(text, cell, position >= 2)
 
     End Sub
     Public Sub AppendSegmentWithUnderline(ByVal kind As SegmentKind, ByRef buffer As String, ByRef value As Object, ByRef precision As Integer, ByRef style As PlotData.HeType)
@@ -154,7 +154,7 @@ Partial Module ReportPrinter
 
                 buffer &= ReportPrinter.FormatValue(value, precision) & ResourceStrings.GetString(509393)
 
-                ReportPrinter.WriteUnderlinedText(buffer, headingCell, True)
+                ReportPrinter.ApplyCharacterFormat(buffer, headingCell, True)
                 ' The underline is cleared in the cache, the cell and the selection together, so
                 ' the next formatted write does not carry the underline on.
                 Tolerances.LastUnderline = 0
@@ -174,7 +174,7 @@ Partial Module ReportPrinter
 
                 buffer &= ReportPrinter.FormatValue(value, precision)
 
-                ReportPrinter.WriteUnderlinedText(buffer, subheadingCell, False)
+                ReportPrinter.ApplyCharacterFormat(buffer, subheadingCell, False)
 
                 Tolerances.LastUnderline = 0
                 subheadingCell.Font.Underline = 0
@@ -182,7 +182,7 @@ Partial Module ReportPrinter
 
                 ' The separator is written after the underline is switched off, so it is never
                 ' underlined.
-                ReportPrinter.WriteUnderlinedText(ResourceStrings.GetString(171779), subheadingCell, False)
+                ReportPrinter.ApplyCharacterFormat(ResourceStrings.GetString(171779), subheadingCell, False)
 
                 buffer = ""
 
@@ -210,7 +210,7 @@ Partial Module ReportPrinter
 
                 buffer &= ReportPrinter.FormatValue(value, precision) & ResourceStrings.GetString(509393)
 
-                Call ReportPrinter.WriteSegmentText(buffer, cell, True)
+                Call ReportPrinter.AppendFormattedText(buffer, cell, True)
 
                 buffer = ""
             Case ReportPrinter.SegmentKind.Subheading
@@ -221,7 +221,7 @@ Partial Module ReportPrinter
 
                 buffer &= ReportPrinter.FormatValue(value, precision) & ResourceStrings.GetString(171779)
 
-                Call ReportPrinter.WriteSegmentText(buffer, cell, False)
+                Call ReportPrinter.AppendFormattedText(buffer, cell, False)
 
                 buffer = ""
         End Select
@@ -403,4 +403,44 @@ Partial Module ReportPrinter
 
 End Module
 
+Partial Module PlotData
+
+    ''' <summary>
+    ''' The format of one value written to the report: its font, its color and the number of
+    ''' decimals (Precision) it is shown with.
+    ''' </summary>
+    <Serializable()> _
+    Public Structure Cell3
+        Public Font As ChartStructures.FontType
+        Public Color As System.Drawing.Color
+        Public Precision As Integer
+    End Structure
+
+End Module
+
+Partial Module Tolerances
+
+    ''' <summary>The font the report's plain lines are written in.</summary>
+    Public DefaultFont As PlotData.Cell3 = NewDefaultFont()
+
+    Private Function NewDefaultFont() As PlotData.Cell3
+        Dim d As PlotData.Cell3
+        d.Font.FontName = "Times New Roman"
+        d.Font.Size = 10
+        d.Color = System.Drawing.Color.Black
+        Return d
+    End Function
+
+End Module
+
+Partial Module ReportPrinter
+
+    ''' <summary>One labelled value of WriteLabeledCellGroup: its decimals, color and weight.</summary>
+    Public Structure CellSpec
+        Public Decimals As Integer
+        Public Color As System.Drawing.Color
+        Public Bold As Integer
+    End Structure
+
+End Module
 End Namespace

@@ -52,7 +52,7 @@ Partial Module ReportPrinter
         If d = 0 Then
             Select Case PaperType
                 Case ReportPrinter.ViewKind.Draft
-                    If PageOrientation = ReportPrinter.Orientation2.Portrait Then
+                    If Tolerances.PageOrientation = ReportPrinter.Orientation2.Portrait Then
                         e = 0.1 * PlatformFlags.ScaleFactor
                         g = 0.151136 * PlatformFlags.ScaleFactor
                     Else
@@ -60,7 +60,7 @@ Partial Module ReportPrinter
                         g = 0.09375 * PlatformFlags.ScaleFactor
                     End If
                 Case ViewKind.PageLayout
-                    If PageOrientation = ReportPrinter.Orientation2.Portrait Then
+                    If Tolerances.PageOrientation = ReportPrinter.Orientation2.Portrait Then
                         e = 0.097 * PlatformFlags.ScaleFactor
                         g = 0.126307 * PlatformFlags.ScaleFactor
                     Else
@@ -68,7 +68,7 @@ Partial Module ReportPrinter
                         g = 0.091544 * PlatformFlags.ScaleFactor
                     End If
                 Case Else
-                    If PageOrientation = ReportPrinter.Orientation2.Portrait Then
+                    If Tolerances.PageOrientation = ReportPrinter.Orientation2.Portrait Then
                         e = 0.1 * PlatformFlags.ScaleFactor
                         g = 0.12 * PlatformFlags.ScaleFactor
                     Else
@@ -81,19 +81,19 @@ Partial Module ReportPrinter
             ' in.
             Select Case PaperType
                 Case ReportPrinter.ViewKind.Draft
-                    If PageOrientation = ReportPrinter.Orientation2.Portrait Then
+                    If Tolerances.PageOrientation = ReportPrinter.Orientation2.Portrait Then
                         e = 0.086 * PlatformFlags.ScaleFactor
                     Else
                         e = 0.14 * PlatformFlags.ScaleFactor
                     End If
                 Case ViewKind.PageLayout
-                    If PageOrientation = ReportPrinter.Orientation2.Portrait Then
+                    If Tolerances.PageOrientation = ReportPrinter.Orientation2.Portrait Then
                         e = 0.083 * PlatformFlags.ScaleFactor
                     Else
                         e = 0.117 * PlatformFlags.ScaleFactor
                     End If
                 Case Else
-                    If PageOrientation = ReportPrinter.Orientation2.Portrait Then
+                    If Tolerances.PageOrientation = ReportPrinter.Orientation2.Portrait Then
                         e = 0.086 * PlatformFlags.ScaleFactor
                     Else
                         e = 0.11 * PlatformFlags.ScaleFactor
@@ -117,7 +117,7 @@ Partial Module ReportPrinter
                         LayoutSettings.MaxCount = 21474836
                         LayoutSettings.TwipsPerPoint = 0
                     Else
-                        If PageOrientation = ReportPrinter.Orientation2.Portrait Then
+                        If Tolerances.PageOrientation = ReportPrinter.Orientation2.Portrait Then
                             ' A PageLayout portrait page with any header set has a usable height
                             ' of (1170 - 30 - 50) / 100 = 10.9.
                             h = (.PageSize.Height - .PageMargins.Top - .PageMargins.Bottom) / 100
@@ -175,7 +175,7 @@ Partial Module ReportPrinter
                 Case Else
                     .PageSize = New PageSize(850, 1100)
             End Select
-            If PageOrientation = ReportPrinter.Orientation2.Landscape Then
+            If Tolerances.PageOrientation = ReportPrinter.Orientation2.Landscape Then
                 .Landscape = True
             Else
                 .Landscape = False
@@ -312,5 +312,208 @@ Partial Module ReportPrinter
         ReDim Preserve _sectionNames(i)
     End Sub
 
+    ''' <summary>The view the report pages are laid out for.</summary>
+    Public Enum ViewKind
+        Normal = 0
+        Draft = 1
+        PageLayout = 2
+    End Enum
+
+    Public Enum Orientation2
+        Portrait = 0
+        Landscape = 1
+    End Enum
+
+    ''' <summary>Who and what the report is for: written at the head of a new page.</summary>
+    Public Structure TitleInfoType
+        Public Kind As MessageKinds.MessageKind
+        Public OnlineName As String
+        Public OnlineDate As Double
+        Public ProjectNumber As String
+    End Structure
+
+    ' The report's page and heading settings.
+    Public Const MaxOutputForms As Integer = 10
+    Public PaperType As ViewKind
+    Public TitleInfo As TitleInfoType
+    Public TitleFont As String = ""
+    Public TextColorName As String = "Black"
+    Public TitleColorName As String = "Black"
+    Public CenterTitles As Integer
+    Public HeaderLines As String = ""
+    Public HeaderLeft As Integer
+    Public HeaderCenter As Integer
+    Public HeaderRight As Integer
+    Public LineOffset As Integer
+    Public ShowTitles As Boolean = True
+    Public ShowSubtitle As Integer
+    Public ShowRevision As Integer
+    Public ShowProjectNumber As Integer
+    Public Subtitle As String = ""
+    ' The run state: the procedure panel that writes, whether the output is ready, when the run
+    ' started, and whether the window is refitted or kept hidden at the end.
+    Public ProcedureForm As BRAVATRO.PanelFrm
+    Public OutputReady As Boolean
+    Public RunTimeStamp As String
+    Public RestoreView As Boolean
+    Public HideOutput As Boolean
+
+    ''' <summary>
+    ''' The cell a plain line of the block is written with: its bold, italics and underline, the
+    ''' default font and the text color.
+    ''' </summary>
+    Private Function BlockCell(ByRef he As PlotData.HeType) As PlotData.Cell3
+        Dim cell As PlotData.Cell3
+        cell.Font.Bold = he.Bold
+        cell.Font.Italics = he.Italics
+        cell.Font.Underline = he.Underline
+        cell.Font.FontName = Tolerances.DefaultFont.Font.FontName
+        cell.Font.Size = Tolerances.DefaultFont.Font.Size
+        cell.Color = System.Drawing.Color.FromName(TextColorName)
+        Return cell
+    End Function
+
+    ''' <summary>Sets the bold and underline of the lines written next (1, 1 for headings; 0, 0 for rows).</summary>
+    Public Sub SetPosition(ByRef he As PlotData.HeType, ByVal bold As Integer, ByVal underline As Integer)
+        he.Bold = bold
+        he.Underline = underline
+    End Sub
+
+    ''' <summary>Ends the line: writes a line break and counts the line.</summary>
+    Public Sub Commit(ByRef he As PlotData.HeType)
+        AppendFormattedText(vbCrLf, BlockCell(he), True)
+        LayoutSettings.CurrentCount += 1
+    End Sub
+
+    ''' <summary>Closes the table of this page: a line break, and the page's line count starts over.</summary>
+    Public Sub EndTable(ByRef he As PlotData.HeType)
+        AppendFormattedText(vbCrLf, BlockCell(he), True)
+        LayoutSettings.CurrentCount = 0
+    End Sub
+
+    ''' <summary>Closes the table when the page is full.</summary>
+    Public Sub CheckPageEnd(ByRef he As PlotData.HeType)
+        If LayoutSettings.CurrentCount >= LayoutSettings.MaxCount Then EndTable(he)
+    End Sub
+
+    ' The ends of the blocks the procedures write: a gap line after a row group, a total or
+    ' answer row, a card or a section; EndPage and EndReport close the table.
+    Public Sub GapNM(ByRef he As PlotData.HeType)
+        Commit(he)
+    End Sub
+
+    Public Sub OutAnswerRow(ByRef he As PlotData.HeType)
+        Commit(he)
+    End Sub
+
+    Public Sub TotRul(ByRef he As PlotData.HeType)
+        Commit(he)
+    End Sub
+
+    Public Sub PrintCard(ByRef he As PlotData.HeType)
+        Commit(he)
+    End Sub
+
+    Public Sub AddHePage(ByRef he As PlotData.HeType)
+        Commit(he)
+    End Sub
+
+    Public Sub Head_Section(ByRef he As PlotData.HeType)
+        Commit(he)
+    End Sub
+
+    Public Sub HePrintTable(ByRef he As PlotData.HeType)
+        Commit(he)
+    End Sub
+
+    Public Sub PrintSection(ByRef he As PlotData.HeType)
+        Commit(he)
+    End Sub
+
+    Public Sub Format3(ByRef he As PlotData.HeType)
+        Commit(he)
+    End Sub
+
+    Public Sub EndPage(ByRef he As PlotData.HeType)
+        EndTable(he)
+    End Sub
+
+    Public Sub EndReport(ByRef he As PlotData.HeType)
+        EndTable(he)
+    End Sub
+
+    ''' <summary>Writes a value on a line of its own.</summary>
+    Public Sub WriteText(ByVal text As Object, ByVal decimals As Integer, ByRef he As PlotData.HeType)
+        AppendFormattedText(FormatValue(text, decimals) & vbCrLf, BlockCell(he), True)
+        LayoutSettings.CurrentCount += 1
+    End Sub
+
+    ''' <summary>
+    ''' Writes a section heading. While the block's first section title is due (FirstSectionTitle
+    ''' 1) and the outline has a report title, it becomes a bookmark under that title, named by
+    ''' title (the heading when title is empty).
+    ''' </summary>
+    Public Sub WriteLabel(ByVal heading As Object, ByVal title As String, ByVal decimals As Integer, ByRef he As PlotData.HeType)
+        Dim text As String = FormatValue(heading, decimals)
+        If title = "" Then title = text
+        If ReportSettings.EditorHost.GetBookmarksTree.Nodes.Count = 0 Then he.FirstSectionTitle = 0
+        InsertSectionField(0, text & vbCrLf, title, BlockCell(he), he)
+        he.FirstSectionTitle = 0
+        LayoutSettings.CurrentCount += 1
+    End Sub
+
+    ''' <summary>Writes a section title: a heading bookmarked under its own text.</summary>
+    Public Sub WriteTitle(ByVal title As Object, ByVal decimals As Integer, ByRef he As PlotData.HeType)
+        WriteLabel(title, "", decimals, he)
+    End Sub
+
+    ''' <summary>Records a section of the report: its kind and the index of its caption.</summary>
+    Public Sub AddSection(ByVal sectionType As Integer, ByVal sectionIndex As Integer, ByRef count As Integer, ByRef sections() As PlotData.SectionListType)
+        count += 1
+        ReDim Preserve sections(count)
+        sections(count).SectionId = sectionIndex
+        LayoutSettings.SectionCount += 1
+    End Sub
+
+    ''' <summary>Empties a ruler: no tab stops.</summary>
+    Public Sub set_ruler_zero(ByRef ruler As PlotData.RulerType)
+        ruler.NumItems = 0
+        ruler.TB = New Single(20) {}
+        ruler.Style = New Integer(20) {}
+    End Sub
+
+    ''' <summary>The width of a text in the report's default font, in pixels.</summary>
+    Public Function TextWidth(ByVal text As String) As Integer
+        Using font As New System.Drawing.Font(Tolerances.DefaultFont.Font.FontName, Tolerances.DefaultFont.Font.Size)
+            Return System.Windows.Forms.TextRenderer.MeasureText(text, font).Width
+        End Using
+    End Function
+
+    ''' <summary>The page width in inches.</summary>
+    Public Function GetPageWidth() As Double
+        With ReportSettings.EditorHost.textControl1
+            Return If(.Landscape, .PageSize.Height, .PageSize.Width) / 100
+        End With
+    End Function
+
+    ''' <summary>The width between the page margins in inches.</summary>
+    Public Function GetPageTextWidth() As Double
+        With ReportSettings.EditorHost.textControl1
+            Return GetPageWidth() - (.PageMargins.Left + .PageMargins.Right) / 100
+        End With
+    End Function
+
+End Module
+
+Partial Module ReportSettings
+    Partial Class SelectionCacheType
+        ' AppendMode 1 appends each run to the output; ClearState 1 clears it once, then 2.
+        Public AppendMode As Integer
+        Public ClearState As Integer
+        ' The title count and heading of the selection's own report at a Level above 0.
+        Public Level As Integer
+        Public TitleCount As Integer
+        Public Heading As String
+    End Class
 End Module
 End Namespace

@@ -82,7 +82,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
                     RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, clsNotCorrected, CubeCounts, ItemHeight, MinValue)
                     If ItemHeight = 0 Then
                         ReportSettings.LayoutSettings.ReportStyle = 11
-                        ReportPrinter.BeginTable(Chart)
+                        ReportPrinter.PrintReport(Chart)
                         ReportPrinter.SetPosition(Chart, 1, 1)
                         Chart.FirstSectionTitle = 1
                         ReportPrinter.WriteTitle(_labels(11) & ColumnFactors(TopMargin).VarName & StringTable2.GetText(512488) & ColumnFactors(BottomMargin).VarName & _
@@ -90,7 +90,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
                                              Factors(1).VarName, 0, Chart)
                         ReportPrinter.AddSection(1, 11, _sectionIndex, Sections)
                         ReportPrinter.Commit(Chart)
-                        ReportPrinter.ApplyRuler(_rulers(6), Chart)
+                        ReportPrinter.ApplyTabsToSelection(_rulers(6), Chart)
                         ' The factor name is repeated across all four columns so the header spans
                         ' the level columns.
                         ReportPrinter.WriteCell("", 0, Formats(1), 0, Formats(1), 0, Formats(1), 0, Formats(1), 0, Chart)
@@ -123,7 +123,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
     Private Sub WriteSummaryReport()
         ' The style grows with the number of factors. For example, 4 factors give style 16.
         ReportSettings.LayoutSettings.ReportStyle = 12 + DefaultMaxLength
-        ReportPrinter.BeginTable(Chart)
+        ReportPrinter.PrintReport(Chart)
         ReportPrinter.SetPosition(Chart, 1, 1)
         Chart.FirstSectionTitle = 1
         ReportPrinter.WriteTitle(_labels(12), 0, Chart)
@@ -132,7 +132,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
         Chart.FirstSectionTitle = 1
         ReportPrinter.WriteTitle(StringTable2.GetText(911005), 0, Chart)
         ReportPrinter.SetPosition(Chart, 0, 0)
-        ReportPrinter.ApplyRuler(_rulers(5), Chart)
+        ReportPrinter.ApplyTabsToSelection(_rulers(5), Chart)
         ReportPrinter.WriteCell(StringTable2.GetText(558814), 0, Factors(1).VarName, 0, Chart)
         ReportPrinter.WriteCell(StringTable2.GetText(121035), 0, CStr(_sampleCount), 0, Chart)
         ReportPrinter.WriteCell(StringTable2.GetText(911026), 0, CStr(ValueCount), 0, Chart)
