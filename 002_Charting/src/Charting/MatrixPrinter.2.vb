@@ -258,7 +258,7 @@ Partial Module MatrixPrinter
 					ReportPrinter.AppendSegment(1, text, rowLabels(row), 0, he)
 					If printInfo.FixedColumn <> 0 Then
 						If printInfo.MatFormat = 0 Then
-							LocateCell(row, 1, cellRow, cellCol)
+							ComputeBlockPosition(row, 1, cellRow, cellCol)
 						Else
 							cellRow = row
 							cellCol = 1
@@ -275,7 +275,7 @@ Partial Module MatrixPrinter
 					For col = firstCol To lastCol
 						colIndex = colIndex + 1
 						If printInfo.MatFormat = 0 Then
-							LocateCell(row, col + printInfo.FixedColumn, cellRow, cellCol)
+							ComputeBlockPosition(row, col + printInfo.FixedColumn, cellRow, cellCol)
 						Else
 							cellRow = row
 							cellCol = col + printInfo.FixedColumn
@@ -872,6 +872,56 @@ RestartLayout:
 		' The local table's arrays are released after printing; the caller's arrays were cloned
 		' in.
 		table.Resize(0, 0, 0)
+	End Sub
+
+	''' <summary>Starts a print description: every setting cleared, empty rulers and room for the column formats and headings.</summary>
+	Public Sub InitPrinter(ByRef printInfo As MatPrintType)
+		printInfo = New MatPrintType
+		ReportPrinter.set_ruler_zero(printInfo.DataRuler)
+		ReportPrinter.set_ruler_zero(printInfo.LabelRuler)
+		ReDim printInfo.ColFormat(20)
+		ReDim printInfo.ColHead(20)
+		printInfo.RowsPerCell = 1
+		printInfo.MaxRows = ReportSettings.LayoutSettings.MaxCount
+		printInfo.MaxColumns = 12
+	End Sub
+
+	''' <summary>
+	''' The last tab position (twips) a column may take on the page: the width between the margins,
+	''' less half an inch when the column is centered on its tab.
+	''' </summary>
+	Public Function MaxRulerPosition(ByVal centered As Boolean) As Single
+		Dim limit As Single = CSng(ReportPrinter.GetPageTextWidth() * 1440)
+		If centered Then limit -= 720
+		Return limit
+	End Function
+
+	''' <summary>
+	''' Prints a table laid out by FillCellRows: rows 0 and 1 hold the two heading rows, column 0
+	''' the row labels, the rows from 2 the values.
+	''' </summary>
+	Public Sub PrintWithExtras(ByRef printInfo As MatPrintType, ByRef extra As MatPrintExtraType, ByRef output(,) As Object, ByRef he As PlotData.HeType)
+		Dim lastRow As Integer = output.GetUpperBound(0)
+		Dim lastCol As Integer = output.GetUpperBound(1)
+		Dim rowLabels(lastRow - 1) As String
+		Dim headers1(lastCol) As String
+		Dim headers2(lastCol) As String
+		Dim cells(lastRow - 1, lastCol) As Object
+		Dim row, col As Integer
+		For col = 0 To lastCol
+			headers1(col) = CStr(If(output(0, col), ""))
+			headers2(col) = CStr(If(output(1, col), ""))
+		Next col
+		For row = 1 To lastRow - 1
+			rowLabels(row) = CStr(If(output(row + 1, 0), ""))
+			For col = 1 To lastCol
+				cells(row, col) = output(row + 1, col)
+			Next col
+		Next row
+		printInfo.NumRows = lastRow - 1
+		printInfo.NumColumns = lastCol
+		printInfo.SetLabelRulerFromExtra(extra)
+		printInfo.WriteObjectTable(0, cells, rowLabels, headers1, headers2, he)
 	End Sub
 
 End Module

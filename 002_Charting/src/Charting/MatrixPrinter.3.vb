@@ -696,7 +696,7 @@ Partial Module MatrixPrinter
 			For row = 1 To size
 				work(row) = 0.0#
 				For col = 1 To size
-					LocateCell(row, col, cellRow, cellCol)
+					ComputeBlockPosition(row, col, cellRow, cellCol)
 					vectors(row, col) = matrix(cellRow, cellCol)
 				Next col
 			Next row

@@ -202,7 +202,7 @@ Partial Module MatrixPrinter
 					ReportPrinter.ApplyTabsToSelection(LabelRuler, he)
 					ReportPrinter.SetPosition(he, 1, 1)
 					'Title
-					ReportPrinter.WriteLabel(SectionTitle, 0, he)
+					ReportPrinter.WriteTitle(SectionTitle, 0, he)
 					ReportPrinter.Commit(he)
 					ReportPrinter.SetPosition(he, 0, 0)
 					ReportPrinter.ApplyTabsToSelection(LabelRuler, he)
@@ -266,7 +266,7 @@ Partial Module MatrixPrinter
 							' MatFormat 0 means packed storage, located through LocateCell.
 							' Otherwise cells are read directly at (row, column).
 							If MatFormat = 0 Then
-								LocateCell(row, 1, cellRow, cellCol)
+								ComputeBlockPosition(row, 1, cellRow, cellCol)
 							Else
 								cellRow = row
 								cellCol = 1
@@ -277,7 +277,7 @@ Partial Module MatrixPrinter
 						For col = firstCol To lastCol
 							colIndex = colIndex + 1
 							If MatFormat = 0 Then
-								LocateCell(row, col + FixedColumn, cellRow, cellCol)
+								ComputeBlockPosition(row, col + FixedColumn, cellRow, cellCol)
 							Else
 								cellRow = row
 								cellCol = col + FixedColumn
@@ -410,7 +410,7 @@ Partial Module MatrixPrinter
 						ReportPrinter.AppendSegment(1, text, rowLabels(row), 0, he)
 						If FixedColumn <> 0 Then
 							If MatFormat = 0 Then
-								LocateCell(row, 1, cellRow, cellCol)
+								ComputeBlockPosition(row, 1, cellRow, cellCol)
 							Else
 								cellRow = row
 								cellCol = 1
@@ -428,7 +428,7 @@ Partial Module MatrixPrinter
 						For col = firstCol To lastCol
 							colIndex = colIndex + 1
 							If MatFormat = 0 Then
-								LocateCell(row, col + FixedColumn, cellRow, cellCol)
+								ComputeBlockPosition(row, col + FixedColumn, cellRow, cellCol)
 							Else
 								cellRow = row
 								cellCol = col + FixedColumn
