@@ -191,6 +191,37 @@ Partial Module ButtonFactory
             ComputeBounds(programLine)
         End Sub
 
+        ' The shorter forms of Push the layouts use: no program line, no row block.
+        Public Sub Push(ByVal levelPosition As Integer, ByVal linePosition As Integer)
+            Push(levelPosition, linePosition, 0, False)
+        End Sub
+
+        Public Sub Push(ByVal levelPosition As Integer, ByVal linePosition As Integer, ByVal rowBlock As Boolean)
+            Push(levelPosition, linePosition, 0, rowBlock)
+        End Sub
+
+        Public Sub Push(ByVal levelPosition As Integer, ByVal linePosition As Integer, ByVal programLine As Integer)
+            Push(levelPosition, linePosition, programLine, False)
+        End Sub
+
+        ''' <summary>Clears the number state of the level: no digits read, no zeros pending.</summary>
+        Private Sub ResetState()
+            RemainingDigits = 0
+            DecimalIndex = 0
+            PendingZeros = 0
+            IsNumeric = False
+        End Sub
+
+        ''' <summary>The level's left position becomes the layout's adjustment.</summary>
+        Private Sub SetStartId(ByVal levelPosition As Integer)
+            Adjustment = levelPosition
+        End Sub
+
+        ''' <summary>The level's line spacing becomes the layout's default spacing.</summary>
+        Private Sub SetLineId(ByVal linePosition As Integer)
+            DefaultSpacing = linePosition
+        End Sub
+
         Public Sub ComputeBounds(ByVal lev As Integer)
             'new indent level, Reset all levels below to same level
             lev = -Math.Abs(lev)    'lev < = 0 always

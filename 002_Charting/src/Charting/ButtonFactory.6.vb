@@ -279,6 +279,130 @@ Partial Module ButtonFactory
 
         End Function
 
+        ' The control builders the layout modules call. Each appends the record that ParseRecord
+        ' reads back, through BuildControlCommand: kind, texts, the two values, tag, width (the
+        ' spacing field), top, indent, height, level and size hint.
+
+        Function BuildList(buttonType As _ButtonType, text As String, secondText As String, firstValue As Integer, secondValue As Integer, Optional width As Integer = 0, Optional top As Integer = 0, Optional indent As Integer = 0, Optional tag As String = "", Optional height As Integer = 0, Optional level As Integer = 0, Optional sizeHint As Integer = 0) As String
+            Return BuildControlCommand(buttonType, text, secondText, firstValue, secondValue, tag, width, top, indent, height, level, sizeHint)
+        End Function
+
+        Function BuildCombo(buttonType As _ButtonType, text As String, secondText As String, firstValue As Integer, secondValue As Integer, Optional width As Integer = 0, Optional top As Integer = 0, Optional indent As Integer = 0, Optional tag As String = "", Optional height As Integer = 0, Optional level As Integer = 0, Optional sizeHint As Integer = 0) As String
+            Return BuildControlCommand(buttonType, text, secondText, firstValue, secondValue, tag, width, top, indent, height, level, sizeHint)
+        End Function
+
+        Function BuildListBox(buttonType As _ButtonType, text As String, secondText As String, firstValue As Integer, secondValue As Integer, Optional width As Integer = 0, Optional top As Integer = 0, Optional indent As Integer = 0, Optional tag As String = "", Optional height As Integer = 0, Optional level As Integer = 0, Optional sizeHint As Integer = 0) As String
+            Return BuildControlCommand(buttonType, text, secondText, firstValue, secondValue, tag, width, top, indent, height, level, sizeHint)
+        End Function
+
+        Function BuildComboButton(buttonType As _ButtonType, text As String, secondText As String, firstValue As Integer, secondValue As Integer, Optional width As Integer = 0, Optional top As Integer = 0, Optional indent As Integer = 0, Optional tag As String = "", Optional height As Integer = 0, Optional level As Integer = 0, Optional sizeHint As Integer = 0) As String
+            Return BuildControlCommand(buttonType, text, secondText, firstValue, secondValue, tag, width, top, indent, height, level, sizeHint)
+        End Function
+
+        Function BuildListButton(buttonType As _ButtonType, text As String, secondText As String, firstValue As Integer, secondValue As Integer, Optional width As Integer = 0, Optional top As Integer = 0, Optional indent As Integer = 0, Optional tag As String = "", Optional height As Integer = 0, Optional level As Integer = 0, Optional sizeHint As Integer = 0) As String
+            Return BuildControlCommand(buttonType, text, secondText, firstValue, secondValue, tag, width, top, indent, height, level, sizeHint)
+        End Function
+
+        Function BuildComboBox(buttonType As _ButtonType, text As String, secondText As String, firstValue As Integer, secondValue As Integer, Optional width As Integer = 0, Optional top As Integer = 0, Optional indent As Integer = 0, Optional tag As String = "", Optional height As Integer = 0, Optional level As Integer = 0, Optional sizeHint As Integer = 0) As String
+            Return BuildControlCommand(buttonType, text, secondText, firstValue, secondValue, tag, width, top, indent, height, level, sizeHint)
+        End Function
+
+        Function BuildTextBox(buttonType As _ButtonType, text As String, secondText As String, firstValue As Integer, secondValue As Integer, Optional width As Integer = 0, Optional top As Integer = 0, Optional indent As Integer = 0, Optional tag As String = "", Optional height As Integer = 0, Optional level As Integer = 0, Optional sizeHint As Integer = 0, Optional extra As Integer = 0) As String
+            Return BuildControlCommand(buttonType, text, secondText, firstValue, secondValue, tag, width, top, indent, height, level, sizeHint, extra)
+        End Function
+
+        Function BuildScrollTextBox(buttonType As _ButtonType, text As String, secondText As String, firstValue As Integer, secondValue As Integer, Optional width As Integer = 0, Optional top As Integer = 0, Optional indent As Integer = 0, Optional tag As String = "", Optional height As Integer = 0, Optional level As Integer = 0, Optional sizeHint As Integer = 0, Optional extra As Integer = 0) As String
+            Return BuildControlCommand(buttonType, text, secondText, firstValue, secondValue, tag, width, top, indent, height, level, sizeHint, extra)
+        End Function
+
+        Function BuildScrollBox(buttonType As _ButtonType, text As String, secondText As String, firstValue As Integer, secondValue As Integer, Optional width As Integer = 0, Optional top As Integer = 0, Optional indent As Integer = 0, Optional tag As String = "", Optional height As Integer = 0, Optional level As Integer = 0, Optional sizeHint As Integer = 0, Optional extra As Integer = 0) As String
+            Return BuildControlCommand(buttonType, text, secondText, firstValue, secondValue, tag, width, top, indent, height, level, sizeHint, extra)
+        End Function
+
+        Function BuildSingleVarTextBox(buttonType As _ButtonType, text As String, secondText As String, firstValue As Integer, Optional width As Integer = 0, Optional top As Integer = 0, Optional indent As Integer = 0, Optional tag As String = "", Optional height As Integer = 0, Optional level As Integer = 0, Optional sizeHint As Integer = 0) As String
+            Return BuildControlCommand(buttonType, text, secondText, firstValue, 0, tag, width, top, indent, height, level, sizeHint)
+        End Function
+
+        Function BuildVariableBox(buttonType As _ButtonType, text As String, secondText As String, firstValue As Integer, Optional width As Integer = 0, Optional top As Integer = 0, Optional indent As Integer = 0, Optional tag As String = "", Optional height As Integer = 0, Optional level As Integer = 0, Optional sizeHint As Integer = 0) As String
+            Return BuildControlCommand(buttonType, text, secondText, firstValue, 0, tag, width, top, indent, height, level, sizeHint)
+        End Function
+
+        Function BuildSingleVarBox(buttonType As _ButtonType, text As String, secondText As String, firstValue As Integer, Optional width As Integer = 0, Optional top As Integer = 0, Optional indent As Integer = 0, Optional tag As String = "", Optional height As Integer = 0, Optional level As Integer = 0, Optional sizeHint As Integer = 0) As String
+            Return BuildControlCommand(buttonType, text, secondText, firstValue, 0, tag, width, top, indent, height, level, sizeHint)
+        End Function
+
+        Function BuildVariableTextBox(buttonType As _ButtonType, text As String, secondText As String, firstValue As Integer, Optional width As Integer = 0, Optional top As Integer = 0, Optional indent As Integer = 0, Optional tag As String = "", Optional height As Integer = 0, Optional level As Integer = 0, Optional sizeHint As Integer = 0) As String
+            Return BuildControlCommand(buttonType, text, secondText, firstValue, 0, tag, width, top, indent, height, level, sizeHint)
+        End Function
+
+        Function BuildSingleVariableBox(buttonType As _ButtonType, text As String, secondText As String, firstValue As Integer, Optional width As Integer = 0, Optional top As Integer = 0, Optional indent As Integer = 0, Optional tag As String = "", Optional height As Integer = 0, Optional level As Integer = 0, Optional sizeHint As Integer = 0) As String
+            Return BuildControlCommand(buttonType, text, secondText, firstValue, 0, tag, width, top, indent, height, level, sizeHint)
+        End Function
+
+        Function BuildMultiLineTextBox(buttonType As _ButtonType, text As String, secondText As String, firstValue As Integer, lines As Integer, Optional width As Integer = 0, Optional top As Integer = 0, Optional indent As Integer = 0, Optional tag As String = "", Optional height As Integer = 0, Optional level As Integer = 0) As String
+            Return BuildControlCommand(buttonType, text, secondText, firstValue, lines, tag, width, top, indent, height, level)
+        End Function
+
+        Function BuildMultiLineBox(buttonType As _ButtonType, text As String, secondText As String, firstValue As Integer, lines As Integer, Optional width As Integer = 0, Optional top As Integer = 0, Optional indent As Integer = 0, Optional tag As String = "", Optional height As Integer = 0, Optional level As Integer = 0) As String
+            Return BuildControlCommand(buttonType, text, secondText, firstValue, lines, tag, width, top, indent, height, level)
+        End Function
+
+        Function BuildVarsTextBox(buttonType As _ButtonType, text As String, secondText As String, firstValue As Integer, lines As Integer, Optional width As Integer = 0, Optional top As Integer = 0, Optional indent As Integer = 0, Optional tag As String = "", Optional height As Integer = 0, Optional level As Integer = 0) As String
+            Return BuildControlCommand(buttonType, text, secondText, firstValue, lines, tag, width, top, indent, height, level)
+        End Function
+
+        Function BuildVariablesBox(buttonType As _ButtonType, text As String, secondText As String, firstValue As Integer, lines As Integer, Optional width As Integer = 0, Optional top As Integer = 0, Optional indent As Integer = 0, Optional tag As String = "", Optional height As Integer = 0, Optional level As Integer = 0) As String
+            Return BuildControlCommand(buttonType, text, secondText, firstValue, lines, tag, width, top, indent, height, level)
+        End Function
+
+        Function BuildVarTextBox(buttonType As _ButtonType, text As String, secondText As String, firstValue As Integer, lines As Integer, Optional width As Integer = 0, Optional top As Integer = 0, Optional indent As Integer = 0, Optional tag As String = "", Optional height As Integer = 0, Optional level As Integer = 0) As String
+            Return BuildControlCommand(buttonType, text, secondText, firstValue, lines, tag, width, top, indent, height, level)
+        End Function
+
+        Function BuildVariablesTextBox(buttonType As _ButtonType, text As String, secondText As String, firstValue As Integer, lines As Integer, Optional width As Integer = 0, Optional top As Integer = 0, Optional indent As Integer = 0, Optional tag As String = "", Optional height As Integer = 0, Optional level As Integer = 0) As String
+            Return BuildControlCommand(buttonType, text, secondText, firstValue, lines, tag, width, top, indent, height, level)
+        End Function
+
+        Function BuildVariableList(buttonType As _ButtonType, text As String, secondText As String, firstValue As Integer, lines As Integer, Optional width As Integer = 0, Optional top As Integer = 0, Optional indent As Integer = 0, Optional tag As String = "", Optional height As Integer = 0, Optional level As Integer = 0) As String
+            Return BuildControlCommand(buttonType, text, secondText, firstValue, lines, tag, width, top, indent, height, level)
+        End Function
+
+        Function BuildMultiVarBox(buttonType As _ButtonType, text As String, secondText As String, firstValue As Integer, lines As Integer, Optional width As Integer = 0, Optional top As Integer = 0, Optional indent As Integer = 0, Optional tag As String = "", Optional height As Integer = 0, Optional level As Integer = 0) As String
+            Return BuildControlCommand(buttonType, text, secondText, firstValue, lines, tag, width, top, indent, height, level)
+        End Function
+
+        Function BuildCheckedList(buttonType As _ButtonType, text As String, secondText As String, firstValue As Integer, secondValue As Integer, rows As Integer, Optional width As Integer = 0, Optional top As Integer = 0, Optional indent As Integer = 0, Optional tag As String = "", Optional height As Integer = 0, Optional level As Integer = 0) As String
+            Return BuildControlCommand(buttonType, text, secondText, firstValue, secondValue, tag, width, top, indent, height, level, 0, rows)
+        End Function
+
+        ' The row helpers. Within BeginRow ... EndRow the controls keep the row's top: the first
+        ' control after a heading does not shift it again. NextColumn and NextLine move the
+        ' cursor by the level's spacing; BeginGroup ... EndGroup marks the controls between as
+        ' highlighted, so each of them takes over the layout mode.
+        Sub BeginRow()
+            IsComplete = True
+        End Sub
+
+        Sub EndRow()
+            IsComplete = False
+        End Sub
+
+        Sub NextColumn()
+            Adjustment += DefaultSpacing
+        End Sub
+
+        Sub NextLine()
+            Adjustment = BaseIndent
+            Position += DefaultSpacing
+        End Sub
+
+        Sub BeginGroup()
+            Highlight = True
+        End Sub
+
+        Sub EndGroup()
+            Highlight = False
+        End Sub
 
     End Structure
 
