@@ -52,7 +52,7 @@ Module SequenceStatistics
                 '            CORRELATION
                 For row = 1 To variableCount
                     For col = row To variableCount
-                        MatrixPrinter.MapIndexPair(row, col, mappedRow, mappedCol)
+                        MatrixPrinter.ComputeBlockPosition(row, col, mappedRow, mappedCol)
                         work(row, col) = matrices(groupIndex, mappedRow, mappedCol)
                         work(col, row) = work(row, col)
                     Next

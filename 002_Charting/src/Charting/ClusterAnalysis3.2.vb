@@ -7,7 +7,7 @@ Partial Friend NotInheritable Class ClusterAnalysis3
 #Region "Rutinas"
 	Private Sub ComputeCorrelations()
         MatrixPrinter.ComputeBlockPosition(MaxRows, (MaxRows), Anchor, Base)
-        MatrixPrinter.ResolveCell(MaxRows, MaxRows, RangeStart, RangeEnd)
+        MatrixPrinter.ComputeBlockPosition(MaxRows, MaxRows, RangeStart, RangeEnd)
         ReDim Grid(Anchor, Base)
         ReDim Coordinates(Anchor, Base)
         ReDim Coefficients(Anchor, Base)
@@ -31,7 +31,7 @@ Partial Friend NotInheritable Class ClusterAnalysis3
                 Next
                 For ItemCount = 1 To MaxRows
                     For ColumnIndex = ItemCount To MaxRows
-                        MatrixPrinter.ResolveCell(ColumnIndex, ItemCount, Group, PairColumn)
+                        MatrixPrinter.ComputeBlockPosition(ColumnIndex, ItemCount, Group, PairColumn)
                         If (Links(ItemCount) + _
                               Links(ColumnIndex)) = 0 Then
                             Projection(Group, PairColumn) = Projection(Group, PairColumn) + VariableValues(ItemCount)
@@ -45,7 +45,7 @@ Partial Friend NotInheritable Class ClusterAnalysis3
         Call AppHelpers.Tick()
         For ItemCount = 1 To MaxRows
             For ColumnIndex = ItemCount To MaxRows
-                MatrixPrinter.ResolveCell(ColumnIndex, ItemCount, Group, PairColumn)
+                MatrixPrinter.ComputeBlockPosition(ColumnIndex, ItemCount, Group, PairColumn)
                 If Grid(Group, PairColumn) > 0 Then
                     Projection(Group, PairColumn) = Projection(Group, PairColumn) / Grid(Group, PairColumn)
                     Coefficients(Group, PairColumn) = Coefficients(Group, PairColumn) / Grid(Group, PairColumn)
@@ -67,7 +67,7 @@ Partial Friend NotInheritable Class ClusterAnalysis3
                 Next
                 For ItemCount = 1 To MaxRows
                     For ColumnIndex = ItemCount To MaxRows
-                        MatrixPrinter.ResolveCell(ColumnIndex, ItemCount, Group, PairColumn)
+                        MatrixPrinter.ComputeBlockPosition(ColumnIndex, ItemCount, Group, PairColumn)
                         If (Links(ItemCount) + _
                               Links(ColumnIndex)) = 0 Then
                             Bandwidth = VariableValues(ItemCount) - Projection(Group, PairColumn)
@@ -82,7 +82,7 @@ Partial Friend NotInheritable Class ClusterAnalysis3
         Next BlockSize
         For ItemCount = 1 To MaxRows
             For ColumnIndex = ItemCount To MaxRows
-                MatrixPrinter.ResolveCell(ColumnIndex, ItemCount, Group, PairColumn)
+                MatrixPrinter.ComputeBlockPosition(ColumnIndex, ItemCount, Group, PairColumn)
                 FirstNorm = Matrix1(Group, PairColumn)
                 Extent = Matrix2(Group, PairColumn)
                 If (FirstNorm * Extent) > MaxDistance Then
@@ -105,10 +105,10 @@ Partial Friend NotInheritable Class ClusterAnalysis3
         Baseline = 0
         Sum = 0
         For CurrentRow = 1 To MaxRows - 1
-            MatrixPrinter.ResolveCell(CurrentRow, CurrentRow, FirstVariable, Cursor)
+            MatrixPrinter.ComputeBlockPosition(CurrentRow, CurrentRow, FirstVariable, Cursor)
             For CurrentColumn = CurrentRow + 1 To MaxRows
-                MatrixPrinter.ResolveCell(CurrentRow, CurrentColumn, PairFirstIndex, PairSecondIndex)
-                MatrixPrinter.ResolveCell(CurrentColumn, CurrentColumn, Height, OtherColumn)
+                MatrixPrinter.ComputeBlockPosition(CurrentRow, CurrentColumn, PairFirstIndex, PairSecondIndex)
+                MatrixPrinter.ComputeBlockPosition(CurrentColumn, CurrentColumn, Height, OtherColumn)
                 PairScore = Coordinates(FirstVariable, Cursor) + _
                 Coordinates(Height, OtherColumn) - _
                 2 * Coordinates(PairFirstIndex, PairSecondIndex)

@@ -174,7 +174,7 @@ Friend NotInheritable Class CorrelationAnalysis
         End If
         For varA = 1 To maxObsIndex
             pairRecords(1).VarNo = indexA(varA)
-            MatrixPrinter.GetCellIndex(varA, varA, diagRow, diagCol)
+            MatrixPrinter.ComputeBlockPosition(varA, varA, diagRow, diagCol)
             ' The diagonal is fixed at 1. The varA = varB branch below stores only the count.
             spearmanMatrix(diagRow, diagCol) = 1
             RichTextHelper.AppendNote(panel.RichTextBox_Notes, StringTable2.GetText(853914) + CStr(varA) + StringTable2.GetText(268544) + CStr(maxObsIndex))
@@ -183,7 +183,7 @@ Friend NotInheritable Class CorrelationAnalysis
                 validRowsCount = 0
                 ' Only cells with varB >= varA are computed, but printing reads every (a, b). This
                 ' relies on GetCellIndex giving (a, b) and (b, a) the same cell.
-                MatrixPrinter.GetCellIndex(varA, varB, cellRow, cellCol)
+                MatrixPrinter.ComputeBlockPosition(varA, varB, cellRow, cellCol)
                 ReDim predictedSums(lastRow), yValues(lastRow)
                 For innerLoop = firstRow To lastRow
                     If ConditionChecker.TryAdvance(innerLoop) Then
@@ -223,13 +223,13 @@ Friend NotInheritable Class CorrelationAnalysis
             ReDim partialBlock(partialCount, partialCount), crossBlock(displayCount, partialCount)
             For paramIndex = 1 To partialCount
                 For colLoop = 1 To partialCount
-                    MatrixPrinter.GetCellIndex(paramIndex + displayCount, colLoop + displayCount, cellRow, cellCol)
+                    MatrixPrinter.ComputeBlockPosition(paramIndex + displayCount, colLoop + displayCount, cellRow, cellCol)
                     partialBlock(paramIndex, colLoop) = spearmanMatrix(cellRow, cellCol)
                 Next colLoop
             Next paramIndex
             For paramIndex = 1 To displayCount
                 For colLoop = 1 To partialCount
-                    MatrixPrinter.GetCellIndex(paramIndex, colLoop + displayCount, cellRow, cellCol)
+                    MatrixPrinter.ComputeBlockPosition(paramIndex, colLoop + displayCount, cellRow, cellCol)
                     crossBlock(paramIndex, colLoop) = spearmanMatrix(cellRow, cellCol)
                 Next colLoop
             Next paramIndex
@@ -248,7 +248,7 @@ Friend NotInheritable Class CorrelationAnalysis
                     RichTextHelper.AppendNote(panel.RichTextBox_Notes, StringTable2.GetText(854027) + CStr(obsIndex) + StringTable2.GetText(268544) + CStr(printCounts(2)))
                 End If
                 For varIndex = 1 To printCounts(2)
-                    MatrixPrinter.GetCellIndex(obsIndex, varIndex, cellRow, cellCol)
+                    MatrixPrinter.ComputeBlockPosition(obsIndex, varIndex, cellRow, cellCol)
                     ExportHelpers.StoreRowValue(spearmanMatrix(cellRow, cellCol), 2, varIndex, obsIndex, printCounts, printIndex)
                 Next varIndex
             Next obsIndex
@@ -369,7 +369,7 @@ Friend NotInheritable Class CorrelationAnalysis
                             skipFlag = recordCount
                         End If
                         If skipFlag = 0 Then
-                            MatrixPrinter.GetCellIndex(obsIndex, varIndex, cellRow, cellCol)
+                            MatrixPrinter.ComputeBlockPosition(obsIndex, varIndex, cellRow, cellCol)
                             meanX(cellRow, cellCol) = meanX(cellRow, cellCol) + rawValues(indexA(varIndex))
                             meanY(cellRow, cellCol) = meanY(cellRow, cellCol) + rawValues(indexA(obsIndex))
                             validCount2(cellRow, cellCol) = validCount2(cellRow, cellCol) + 1
@@ -381,7 +381,7 @@ Friend NotInheritable Class CorrelationAnalysis
         RichTextHelper.AppendNote(panel.RichTextBox_Notes, StringTable2.GetText(854130))
         For varIndex = 1 To maxObsIndex
             For obsIndex = varIndex To maxObsIndex
-                MatrixPrinter.GetCellIndex(obsIndex, varIndex, cellRow, cellCol)
+                MatrixPrinter.ComputeBlockPosition(obsIndex, varIndex, cellRow, cellCol)
                 If validCount2(cellRow, cellCol) > 0 Then
                     meanX(cellRow, cellCol) = meanX(cellRow, cellCol) / validCount2(cellRow, cellCol)
                     meanY(cellRow, cellCol) = meanY(cellRow, cellCol) / validCount2(cellRow, cellCol)
@@ -416,7 +416,7 @@ Friend NotInheritable Class CorrelationAnalysis
                             skipFlag = recordCount
                         End If
                         If skipFlag = 0 Then
-                            MatrixPrinter.GetCellIndex(obsIndex, varIndex, cellRow, cellCol)
+                            MatrixPrinter.ComputeBlockPosition(obsIndex, varIndex, cellRow, cellCol)
                             obsValues = rawValues(indexA(varIndex)) - meanX(cellRow, cellCol)
                             obsRaw = rawValues(indexA(obsIndex)) - meanY(cellRow, cellCol)
                             ssXMatrix(cellRow, cellCol) = ssXMatrix(cellRow, cellCol) + obsValues * obsValues
@@ -433,7 +433,7 @@ Friend NotInheritable Class CorrelationAnalysis
         sumCovOff = 0
         For varIndex = 1 To maxObsIndex
             For obsIndex = varIndex To maxObsIndex
-                MatrixPrinter.GetCellIndex(obsIndex, varIndex, cellRow, cellCol)
+                MatrixPrinter.ComputeBlockPosition(obsIndex, varIndex, cellRow, cellCol)
                 ssX = ssXMatrix(cellRow, cellCol)
                 ssY = ssYMatrix(cellRow, cellCol)
                 sumProduct = ssX * ssY
@@ -471,13 +471,13 @@ Friend NotInheritable Class CorrelationAnalysis
             ReDim partialBlock(partialCount, partialCount), crossBlock(displayCount, partialCount)
             For paramIndex = 1 To partialCount
                 For colLoop = 1 To partialCount
-                    MatrixPrinter.GetCellIndex(paramIndex + displayCount, colLoop + displayCount, cellRow, cellCol)
+                    MatrixPrinter.ComputeBlockPosition(paramIndex + displayCount, colLoop + displayCount, cellRow, cellCol)
                     partialBlock(paramIndex, colLoop) = pearsonMatrix(cellRow, cellCol)
                 Next colLoop
             Next paramIndex
             For paramIndex = 1 To displayCount
                 For colLoop = 1 To partialCount
-                    MatrixPrinter.GetCellIndex(paramIndex, colLoop + displayCount, cellRow, cellCol)
+                    MatrixPrinter.ComputeBlockPosition(paramIndex, colLoop + displayCount, cellRow, cellCol)
                     crossBlock(paramIndex, colLoop) = pearsonMatrix(cellRow, cellCol)
                 Next colLoop
             Next paramIndex
@@ -495,7 +495,7 @@ Friend NotInheritable Class CorrelationAnalysis
                     RichTextHelper.AppendNote(panel.RichTextBox_Notes, StringTable2.GetText(854027) + CStr(obsIndex) + StringTable2.GetText(268544) + CStr(printCounts(1)))
                 End If
                 For varIndex = 1 To printCounts(1)
-                    MatrixPrinter.GetCellIndex(obsIndex, varIndex, cellRow, cellCol)
+                    MatrixPrinter.ComputeBlockPosition(obsIndex, varIndex, cellRow, cellCol)
                     ExportHelpers.StoreRowValue(pearsonMatrix(cellRow, cellCol), 1, varIndex, obsIndex, printCounts, printIndex)
                 Next varIndex
             Next obsIndex
@@ -518,15 +518,15 @@ Friend NotInheritable Class CorrelationAnalysis
             lastIndex = displayCount + innerLoop - 1
             AppHelpers.Tick()
             For varIndex = 1 To lastIndex
-                MatrixPrinter.GetCellIndex(varIndex, innerLoop, rowIK, colIK)
+                MatrixPrinter.ComputeBlockPosition(varIndex, innerLoop, rowIK, colIK)
                 For obsIndex = varIndex To lastIndex
-                    MatrixPrinter.GetCellIndex(obsIndex, varIndex, cellRow, cellCol)
-                    MatrixPrinter.GetCellIndex(obsIndex, innerLoop, rowJK, colJK)
+                    MatrixPrinter.ComputeBlockPosition(obsIndex, varIndex, cellRow, cellCol)
+                    MatrixPrinter.ComputeBlockPosition(obsIndex, innerLoop, rowJK, colJK)
                     If validCount2(cellRow, cellCol) > 0 Then
                         If validCount2(rowJK, colJK) > 0 Then
                             If validCount2(rowIK, colIK) > 0 Then
-                                MatrixPrinter.GetCellIndex(obsIndex, innerLoop + displayCount, rowJZ, colJZ)
-                                MatrixPrinter.GetCellIndex(innerLoop + displayCount, varIndex, rowZI, colZI)
+                                MatrixPrinter.ComputeBlockPosition(obsIndex, innerLoop + displayCount, rowJZ, colJZ)
+                                MatrixPrinter.ComputeBlockPosition(innerLoop + displayCount, varIndex, rowZI, colZI)
                                 If matrixSource = 1 Then
                                     rAB = pearsonMatrix(cellRow, cellCol)
                                     rA = pearsonMatrix(rowJZ, colJZ)
@@ -610,7 +610,7 @@ Friend NotInheritable Class CorrelationAnalysis
                 Case Else
                     For varA = 1 To displayCount
                         For varB = varA To displayCount
-                            MatrixPrinter.GetCellIndex(varA, varB, diagRow, diagCol)
+                            MatrixPrinter.ComputeBlockPosition(varA, varB, diagRow, diagCol)
                             ' This subtracts in place, so pearsonMatrix holds Pearson minus
                             ' Spearman from here on. The difference report must therefore print
                             ' after the Pearson report and after anything else that reads
@@ -636,7 +636,7 @@ Friend NotInheritable Class CorrelationAnalysis
             obsIndex = (varA - 1) * 3 + 1
             rowLabels(obsIndex) = varLabels(varA)
             For varB = 1 To displayCount
-                MatrixPrinter.GetCellIndex(varA, varB, diagRow, diagCol)
+                MatrixPrinter.ComputeBlockPosition(varA, varB, diagRow, diagCol)
                 If reportType = 0 Then
                     basisMatrix = pearsonMatrix(diagRow, diagCol)
                 Else

@@ -52,8 +52,8 @@ Partial Friend NotInheritable Class GridBuilder
                 ' Source cells are looked up through InputOrder, but targets use loop positions,
                 ' so the working matrix is in selection order and row 0 of LookupTable must be
                 ' read through InputOrder too.
-                Call MatrixPrinter.SymmetricIndex(InputOrder(_rowIndex), InputOrder(InnerStep), _sourceRow, _sourceColumn)
-                Call MatrixPrinter.SymmetricIndex(_rowIndex, InnerStep, UpdateRow, UpdateColumn)
+                Call MatrixPrinter.ComputeBlockPosition(InputOrder(_rowIndex), InputOrder(InnerStep), _sourceRow, _sourceColumn)
+                Call MatrixPrinter.ComputeBlockPosition(_rowIndex, InnerStep, UpdateRow, UpdateColumn)
                 _workMatrix(UpdateRow, UpdateColumn) = MatrixB(_sourceRow, _sourceColumn) / ScaleB
             Next InnerStep
         Next _rowIndex
@@ -79,11 +79,11 @@ Partial Friend NotInheritable Class GridBuilder
             ' Only pairs with InnerStep >= _rowIndex are visited, so each symmetric cell is
             ' accumulated once.
             For InnerStep = _rowIndex To ExtraRows
-                Call MatrixPrinter.SymmetricIndex(_rowIndex, InnerStep, UpdateRow, UpdateColumn)
+                Call MatrixPrinter.ComputeBlockPosition(_rowIndex, InnerStep, UpdateRow, UpdateColumn)
                 For _outerColIndex = 1 To ExtraRows
                     _cellAccumulator = 0.0#
                     For PivotIndex = 1 To ExtraRows
-                        Call MatrixPrinter.SymmetricIndex(InputOrder(_outerColIndex), InputOrder(PivotIndex), _otherRow, _otherColumn)
+                        Call MatrixPrinter.ComputeBlockPosition(InputOrder(_outerColIndex), InputOrder(PivotIndex), _otherRow, _otherColumn)
                         ' The difference matrix is divided by ScaleA, so eigenvalues from the
                         ' second decomposition carry a ScaleA/ScaleB factor that is restored
                         ' below.
@@ -145,7 +145,7 @@ Partial Friend NotInheritable Class GridBuilder
                 For PivotIndex = 1 To _activeRowCount
                     For InnerStep = 1 To _columnTotal
                         If VisitState(InnerStep) = 1 Then
-                            Call MatrixPrinter.SymmetricIndex(_rowIndex, InnerStep, UpdateRow, UpdateColumn)
+                            Call MatrixPrinter.ComputeBlockPosition(_rowIndex, InnerStep, UpdateRow, UpdateColumn)
                             Weights(PivotIndex, _rowIndex) = Weights(PivotIndex, _rowIndex) + Values(UpdateRow, UpdateColumn) * _basisMatrix(PivotIndex, InnerStep)
                         End If
                     Next InnerStep
@@ -184,7 +184,7 @@ Partial Friend NotInheritable Class GridBuilder
                 For PivotIndex = 1 To MaxIndex
                     For InnerStep = 1 To _columnTotal
                         If VisitState(InnerStep) = 1 Then
-                            Call MatrixPrinter.SymmetricIndex(_rowIndex, InnerStep, UpdateRow, UpdateColumn)
+                            Call MatrixPrinter.ComputeBlockPosition(_rowIndex, InnerStep, UpdateRow, UpdateColumn)
                             MatrixC(PivotIndex, _rowIndex) = MatrixC(PivotIndex, _rowIndex) + Factors2(UpdateRow, UpdateColumn) * LookupTable(PivotIndex, InnerStep)
                         End If
                     Next InnerStep

@@ -99,7 +99,7 @@ Partial Friend NotInheritable Class GridBuilder
                     ' Only cells with j >= i are accumulated, since the cross-products matrix is
                     ' symmetric.
                     For _innerIndex = _rowIndex To _columnTotal
-                        MatrixPrinter.GetCellPosition(_innerIndex, _rowIndex, UpdateRow, UpdateColumn)
+                        MatrixPrinter.ComputeBlockPosition(_innerIndex, _rowIndex, UpdateRow, UpdateColumn)
                         Values(UpdateRow, UpdateColumn) = Values(UpdateRow, UpdateColumn) + _residual * _deviations(_innerIndex)
                     Next _innerIndex
                 Next _rowIndex
@@ -144,7 +144,7 @@ Partial Friend NotInheritable Class GridBuilder
         ' gives 27.
         ScaleB = Offset - ScaleA - 1.0R
         For _rowIndex = 1 To _columnTotal
-            MatrixPrinter.GetCellPosition(_rowIndex, (_rowIndex), _rowIndex2, _columnIndex)
+            MatrixPrinter.ComputeBlockPosition(_rowIndex, (_rowIndex), _rowIndex2, _columnIndex)
             _limitValues(_rowIndex) = Values(_rowIndex2, _columnIndex)
             For _outerColIndex = 1 To _columnTotal
                 If _outerColIndex >= _rowIndex Then
@@ -159,7 +159,7 @@ Partial Friend NotInheritable Class GridBuilder
                             NormB = NormB + _basisMatrix(InnerStep, _rowIndex) * _basisMatrix(PivotIndex, _outerColIndex) * _weight
                         Next PivotIndex
                     Next InnerStep
-                    MatrixPrinter.GetCellPosition(_rowIndex, _outerColIndex, _cellRow, _cellColumn)
+                    MatrixPrinter.ComputeBlockPosition(_rowIndex, _outerColIndex, _cellRow, _cellColumn)
                     ' Within = total - between.
                     Weights2(_cellRow, _cellColumn) = Values(_cellRow, _cellColumn) - NormB
                     ' The within covariance is set only when N > k. Otherwise those cells stay

@@ -25,7 +25,7 @@ Partial Friend NotInheritable Class GridBuilder
     Private Sub EliminatePivot()
         Status = 0
         PivotIndex = StartIndex
-        MatrixPrinter.LocateCell(PivotIndex, PivotIndex, PivotRow, PivotColumn)
+        MatrixPrinter.ComputeBlockPosition(PivotIndex, PivotIndex, PivotRow, PivotColumn)
         PivotEntry = Values(PivotRow, PivotColumn)
         ' A pivot below tolerance exits before anything is written, leaving all three matrices
         ' unchanged.
@@ -37,14 +37,14 @@ Partial Friend NotInheritable Class GridBuilder
         ' Every pivot-column entry is scaled, including the pivot itself. The pivot holds 1 until
         ' it is replaced by its reciprocal at the end.
         For _rowIndex = 1 To _columnTotal
-            MatrixPrinter.LocateCell(_rowIndex, PivotIndex, RowIndex, LastIndex)
+            MatrixPrinter.ComputeBlockPosition(_rowIndex, PivotIndex, RowIndex, LastIndex)
             Values(RowIndex, LastIndex) = Values(RowIndex, LastIndex) / PivotEntry
             Weights2(RowIndex, LastIndex) = Weights2(RowIndex, LastIndex) / PivotWeight
             If PivotFactorEntry > 0.0# Then Factors2(RowIndex, LastIndex) = Factors2(RowIndex, LastIndex) / PivotFactorEntry
         Next _rowIndex
         For _rowIndex = 1 To _columnTotal
             If _rowIndex <> PivotIndex Then
-                MatrixPrinter.LocateCell(_rowIndex, PivotIndex, RowIndex, LastIndex)
+                MatrixPrinter.ComputeBlockPosition(_rowIndex, PivotIndex, RowIndex, LastIndex)
                 PivotValue = Values(RowIndex, LastIndex)
                 PivotWeightScale = Weights2(RowIndex, LastIndex)
                 PivotFactor = Factors2(RowIndex, LastIndex)
@@ -56,12 +56,12 @@ Partial Friend NotInheritable Class GridBuilder
                 ' Starting at _rowIndex updates only cells with column >= row, the half kept in
                 ' packed symmetric storage.
                 For InnerStep = _rowIndex To _columnTotal
-                    MatrixPrinter.LocateCell(_rowIndex, InnerStep, UpdateRow, UpdateColumn)
+                    MatrixPrinter.ComputeBlockPosition(_rowIndex, InnerStep, UpdateRow, UpdateColumn)
 
                     ' The pivot column is skipped here because it was already scaled and gets its
                     ' sign fix below.
                     If InnerStep <> PivotIndex Then
-                        MatrixPrinter.LocateCell(InnerStep, PivotIndex, InnerRow, InnerColumn)
+                        MatrixPrinter.ComputeBlockPosition(InnerStep, PivotIndex, InnerRow, InnerColumn)
                         RowFactor = Values(InnerRow, InnerColumn)
                         RowWeight = Weights2(InnerRow, InnerColumn)
                         TailFactor = Factors2(InnerRow, InnerColumn)

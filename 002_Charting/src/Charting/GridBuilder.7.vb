@@ -58,7 +58,7 @@ Partial Friend NotInheritable Class GridBuilder
 						' On and above the diagonal the cell holds the scaled value as a raw
 						' Double; below it holds the correlation as formatted text.
 						If ColumnIndex >= ColumnCursor Then
-							MatrixPrinter.MapIndices(Buffer(ColumnCursor), ColumnMap(ColumnIndex), _idxA, _idxB)
+							MatrixPrinter.ComputeBlockPosition(Buffer(ColumnCursor), ColumnMap(ColumnIndex), _idxA, _idxB)
 							If Layout = 1 Then
 								_rowAccumulator = MatrixA(_idxA, _idxB)
 								_rowAccumulator = _rowAccumulator / (Offset - 1.0#)
@@ -67,9 +67,9 @@ Partial Friend NotInheritable Class GridBuilder
 							End If
 							Cells(ColumnCursor + 1, ColumnIndex + 1 - 1) = _rowAccumulator
 						Else
-							MatrixPrinter.MapIndices(Buffer(ColumnCursor), ColumnMap(ColumnIndex), _idxA, _idxB)
-							MatrixPrinter.MapIndices(Buffer(ColumnCursor), Buffer(ColumnCursor), _pairI, _pairJ)
-							MatrixPrinter.MapIndices(ColumnMap(ColumnIndex), ColumnMap(ColumnIndex), _pairK, _pairL)
+							MatrixPrinter.ComputeBlockPosition(Buffer(ColumnCursor), ColumnMap(ColumnIndex), _idxA, _idxB)
+							MatrixPrinter.ComputeBlockPosition(Buffer(ColumnCursor), Buffer(ColumnCursor), _pairI, _pairJ)
+							MatrixPrinter.ComputeBlockPosition(ColumnMap(ColumnIndex), ColumnMap(ColumnIndex), _pairK, _pairL)
 							If Layout = 1 Then
 								_rowAccumulator = MatrixA(_idxA, _idxB)
 								' The correlation divides by both square roots, so the Offset - 1
@@ -95,7 +95,7 @@ Partial Friend NotInheritable Class GridBuilder
 						' Row 0 of Factors lands in the title row of layout 3.
 						Cells(ColumnCursor + 1, ColumnIndex + 1 - 1) = FormatHelpers.FormatNumber(Factors(ColumnCursor - 1, ColumnIndex), StringTable2.GetText(802553))
 					Case 4
-						MatrixPrinter.MapIndices(Buffer(ColumnCursor), Buffer(ColumnCursor), _idxA, _idxB)
+						MatrixPrinter.ComputeBlockPosition(Buffer(ColumnCursor), Buffer(ColumnCursor), _idxA, _idxB)
 						' The factor is scaled by the row variable's standard deviation, the
 						' square root of its diagonal over ScaleB.
 						_rowAccumulator = Factors(ColumnCursor, ColumnIndex) * Math.Sqrt(MatrixB(_idxA, _idxB) / ScaleB)
@@ -103,12 +103,12 @@ Partial Friend NotInheritable Class GridBuilder
 					Case 5
 						_cellAccumulator = 0.0#
 						For PivotIndex = 1 To ExtraRows
-							MatrixPrinter.MapIndices(Buffer(PivotIndex), Buffer(PivotIndex), _idxA, _idxB)
+							MatrixPrinter.ComputeBlockPosition(Buffer(PivotIndex), Buffer(PivotIndex), _idxA, _idxB)
 							_valueSquared = MatrixB(_idxA, _idxB)
 							NormB = MatrixB(_idxA, _idxB)
-							MatrixPrinter.MapIndices(Buffer(ColumnCursor), Buffer(PivotIndex), _idxA, _idxB)
+							MatrixPrinter.ComputeBlockPosition(Buffer(ColumnCursor), Buffer(PivotIndex), _idxA, _idxB)
 							_rowAccumulator = MatrixB(_idxA, _idxB)
-							MatrixPrinter.MapIndices(Buffer(ColumnCursor), Buffer(ColumnCursor), _idxA, _idxB)
+							MatrixPrinter.ComputeBlockPosition(Buffer(ColumnCursor), Buffer(ColumnCursor), _idxA, _idxB)
 							NormX = MatrixB(_idxA, _idxB)
 							' Each pivot's scaled factor is weighted by its correlation with the
 							' row variable and summed over the first ExtraRows variables.
@@ -142,16 +142,16 @@ Partial Friend NotInheritable Class GridBuilder
 						Cells(ColumnCursor + 1, ColumnIndex + 1 - 1) = _rowAccumulator
 					Case 9
 						If ColumnIndex >= ColumnCursor Then
-							MatrixPrinter.MapIndices(Buffer(ColumnCursor), ColumnMap(ColumnIndex), _idxA, _idxB)
+							MatrixPrinter.ComputeBlockPosition(Buffer(ColumnCursor), ColumnMap(ColumnIndex), _idxA, _idxB)
 							' The cell shows the difference of the two matrices; below the
 							' diagonal it is standardised by the differences of their diagonals.
 							_rowAccumulator = MatrixA(_idxA, _idxB) - MatrixB(_idxA, _idxB)
 							_rowAccumulator = _rowAccumulator / ScaleA
 							Cells(ColumnCursor + 1, ColumnIndex + 1 - 1) = _rowAccumulator
 						Else
-							MatrixPrinter.MapIndices(Buffer(ColumnCursor), ColumnMap(ColumnIndex), _idxA, _idxB)
-							MatrixPrinter.MapIndices(Buffer(ColumnCursor), Buffer(ColumnCursor), _pairI, _pairJ)
-							MatrixPrinter.MapIndices(ColumnMap(ColumnIndex), ColumnMap(ColumnIndex), _pairK, _pairL)
+							MatrixPrinter.ComputeBlockPosition(Buffer(ColumnCursor), ColumnMap(ColumnIndex), _idxA, _idxB)
+							MatrixPrinter.ComputeBlockPosition(Buffer(ColumnCursor), Buffer(ColumnCursor), _pairI, _pairJ)
+							MatrixPrinter.ComputeBlockPosition(ColumnMap(ColumnIndex), ColumnMap(ColumnIndex), _pairK, _pairL)
 							_rowAccumulator = MatrixA(_idxA, _idxB) - MatrixB(_idxA, _idxB)
 							NormX = Math.Sqrt(MatrixA(_pairI, _pairJ) - MatrixB(_pairI, _pairJ))
 							NormB = Math.Sqrt(MatrixA(_pairK, _pairL) - MatrixB(_pairK, _pairL))

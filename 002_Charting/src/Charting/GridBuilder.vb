@@ -144,7 +144,7 @@ Partial Friend NotInheritable Class GridBuilder
 
                 ' The parenthesised argument passes a copy, so the call cannot change the loop
                 ' variable through it.
-                MatrixPrinter.LocateCell(_rowIndex, (_rowIndex), _rowIndex2, _columnIndex)
+                MatrixPrinter.ComputeBlockPosition(_rowIndex, (_rowIndex), _rowIndex2, _columnIndex)
 
                 ' 29/29 is 1. When the cell is below tolerance the ratio stays 1, which makes the
                 ' remaining fraction 0.

@@ -31,7 +31,7 @@ Module MatrixSolver
     ' elimination below overwrites sscp in place and the sweep needs the unreduced values.
     For row = 1 To numVars + 1
       For col = row To numVars + 1
-        MatrixPrinter.MapIndex(varIndex(row), varIndex(col), cellRow, cellCol)
+        MatrixPrinter.ComputeBlockPosition(varIndex(row), varIndex(col), cellRow, cellCol)
         inverse(cellRow, cellCol) = sscp(cellRow, cellCol)
       Next
     Next
@@ -48,7 +48,7 @@ Module MatrixSolver
       prevCount = k - 1
       For row = 1 To prevCount
         rowVar = varIndex(row)
-        MatrixPrinter.MapIndex(rowVar, (rowVar), diagRow, diagCol)
+        MatrixPrinter.ComputeBlockPosition(rowVar, (rowVar), diagRow, diagCol)
         ' A diagonal at or below tolerance means this variable adds nothing independent. It is
         ' zeroed and reported, and a ratio of zero leaves the later columns unchanged.
         If sscp(diagRow, diagCol) <= ReportSettings.Tolerance Then
@@ -56,13 +56,13 @@ Module MatrixSolver
           message = ReportSettings.Messages(448) + StringTable2.GetText(50052) + factors(rowVar).VarName + StringTable2.GetText(1060871)
           ratio = 0.0
         Else
-          MatrixPrinter.MapIndex(pivotVar, rowVar, targetRow, targetCol)
+          MatrixPrinter.ComputeBlockPosition(pivotVar, rowVar, targetRow, targetCol)
           ratio = sscp(targetRow, targetCol) / sscp(diagRow, diagCol)
         End If
         For col = k To numTerms
           colVar = varIndex(col)
-          MatrixPrinter.MapIndex(colVar, pivotVar, updRow, updCol)
-          MatrixPrinter.MapIndex(colVar, rowVar, cellRow, cellCol)
+          MatrixPrinter.ComputeBlockPosition(colVar, pivotVar, updRow, updCol)
+          MatrixPrinter.ComputeBlockPosition(colVar, rowVar, cellRow, cellCol)
           sscp(updRow, updCol) = sscp(updRow, updCol) - sscp(cellRow, cellCol) * ratio
         Next
       Next
@@ -72,18 +72,18 @@ Module MatrixSolver
     ' every coefficient with a higher index to be final already.
     For col = numVars To 1 Step -1
       colVar = varIndex(col)
-      MatrixPrinter.MapIndex(colVar, colVar, backRow, backCol)
+      MatrixPrinter.ComputeBlockPosition(colVar, colVar, backRow, backCol)
       coefficients(col) = 0.0
       If sscp(backRow, backCol) <= ReportSettings.Tolerance Then
         sscp(backRow, backCol) = 0.0
       Else
-        MatrixPrinter.MapIndex(depVar, colVar, depRow, depCol)
+        MatrixPrinter.ComputeBlockPosition(depVar, colVar, depRow, depCol)
         coefficients(col) = sscp(depRow, depCol) / sscp(backRow, backCol)
         If col <> numVars Then
           startCol = col + 1
           For k = startCol To numVars
             pivotVar = varIndex(k)
-            MatrixPrinter.MapIndex(pivotVar, colVar, termRow, termCol)
+            MatrixPrinter.ComputeBlockPosition(pivotVar, colVar, termRow, termCol)
             coefficients(col) = coefficients(col) - (coefficients(k) * sscp(termRow, termCol)) / sscp(backRow, backCol)
           Next k
         End If
@@ -111,7 +111,7 @@ Module MatrixSolver
     For row = 1 To numVars
       If row Mod 50 = 0 Then AppHelpers.Tick()
       rowVar = varIndex(row)
-      MatrixPrinter.MapIndex(rowVar, rowVar, diagRow, diagCol)
+      MatrixPrinter.ComputeBlockPosition(rowVar, rowVar, diagRow, diagCol)
       pivot = inverse(diagRow, diagCol)
       ' A pivot below tolerance zeroes this variable's whole row and diagonal in the inverse
       ' instead of dividing by almost nothing.
@@ -120,7 +120,7 @@ Module MatrixSolver
         inverse(diagRow, diagCol) = 0.0
       End If
       For col = 1 To activeCount
-        MatrixPrinter.MapIndex(varIndex(col), rowVar, cellRow, cellCol)
+        MatrixPrinter.ComputeBlockPosition(varIndex(col), rowVar, cellRow, cellCol)
         If pivot > ReportSettings.Tolerance Then
           inverse(cellRow, cellCol) = inverse(cellRow, cellCol) / pivot
         Else
@@ -130,16 +130,16 @@ Module MatrixSolver
       Next
       For col = 1 To activeCount
         If col <> row Then
-          MatrixPrinter.MapIndex(varIndex(col), rowVar, cellRow, cellCol)
+          MatrixPrinter.ComputeBlockPosition(varIndex(col), rowVar, cellRow, cellCol)
           cellValue = inverse(cellRow, cellCol)
           If (row < col) AndAlso (swept(row) <> swept(col)) Then cellValue = -cellValue
           scaled = pivot * cellValue
           For k = col To activeCount
             If k <> row Then
-              MatrixPrinter.MapIndex(varIndex(k), rowVar, targetRow, targetCol)
+              MatrixPrinter.ComputeBlockPosition(varIndex(k), rowVar, targetRow, targetCol)
               otherValue = inverse(targetRow, targetCol)
               If (k < row) AndAlso (swept(row) <> swept(k)) Then otherValue = -otherValue
-              MatrixPrinter.MapIndex(varIndex(col), varIndex(k), updRow, updCol)
+              MatrixPrinter.ComputeBlockPosition(varIndex(col), varIndex(k), updRow, updCol)
               inverse(updRow, updCol) = inverse(updRow, updCol) - scaled * otherValue
             End If
           Next

@@ -450,10 +450,10 @@ Friend NotInheritable Class ProfileReport
                     titleRowCount = titleRowCount + 1
                 End If
 
-                MatrixPrinter.LocateElement(paramIndex, _
+                MatrixPrinter.ComputeBlockPosition(paramIndex, _
                                             paramIndex, _
                                             pivotRow, pivotCol)
-                MatrixPrinter.LocateElement(paramIndex, _
+                MatrixPrinter.ComputeBlockPosition(paramIndex, _
                                             depIndex, _
                                             crossRow, crossCol)
                 '----------------------------------------------------------------------
@@ -598,10 +598,10 @@ Friend NotInheritable Class ProfileReport
                     titleRowCount = titleRowCount + 1
                 End If
 
-                MatrixPrinter.LocateElement(paramIndex, _
+                MatrixPrinter.ComputeBlockPosition(paramIndex, _
                                             paramIndex, _
                                             pivotRow, pivotCol)
-                MatrixPrinter.LocateElement(paramIndex, _
+                MatrixPrinter.ComputeBlockPosition(paramIndex, _
                                             depIndex, _
                                             crossRow, crossCol)
                 '----------------------------------------------------------------------
@@ -742,7 +742,7 @@ Friend NotInheritable Class ProfileReport
         For innerLoop = 1 To depIndex              'Initialize variables.....reduced model output
             includedFlags(innerLoop) = 0
             For paramIndex = innerLoop To depIndex
-                MatrixPrinter.LocateElement(innerLoop, _
+                MatrixPrinter.ComputeBlockPosition(innerLoop, _
                                             paramIndex, _
                                             fullRow, _
                                             fullCol)              'Initialize variables....full model output
@@ -825,7 +825,7 @@ Friend NotInheritable Class ProfileReport
             End If
         Next paramIndex
         For paramIndex = 1 To depIndex                  'Make sure all variables considered in search are valid
-            MatrixPrinter.LocateElement(paramIndex, _
+            MatrixPrinter.ComputeBlockPosition(paramIndex, _
                                         paramIndex, _
                                         diagRow, _
                                         diagCol)
@@ -868,7 +868,7 @@ Friend NotInheritable Class ProfileReport
                 If positionMap(paramIndex) <> 0 Then
                     For innerIndex = 1 To totalVarCount
                         If positionMap(innerIndex) <> 0 Then
-                            MatrixPrinter.LocateElement(positionMap(innerIndex), _
+                            MatrixPrinter.ComputeBlockPosition(positionMap(innerIndex), _
                                                         positionMap(paramIndex), _
                                                         crossRow, _
                                                         crossCol)
@@ -881,7 +881,7 @@ Friend NotInheritable Class ProfileReport
                 End If
             Next paramIndex ' END OF LOOP
         End If
-        Call MatrixPrinter.LocateElement(depIndex, _
+        Call MatrixPrinter.ComputeBlockPosition(depIndex, _
                                          depIndex, _
                                          depRow, _
                                          depCol)
@@ -961,7 +961,7 @@ Friend NotInheritable Class ProfileReport
                             deltaValue = caseWeight * (residualTemp - means(paramIndex)) / weightSum
                             stepScale = (weightSum - caseWeight) * deltaValue
                             For innerIndex = paramIndex To totalVarCount
-                                Call MatrixPrinter.LocateElement(innerIndex, _
+                                Call MatrixPrinter.ComputeBlockPosition(innerIndex, _
                                                                  paramIndex, _
                                                                  crossRow, _
                                                                  crossCol)
@@ -1075,7 +1075,7 @@ Friend NotInheritable Class ProfileReport
                 Call PrintDescriptiveHeading()            'Print top heading
             End If
             titleRowCount = titleRowCount + 1
-            MatrixPrinter.LocateElement(paramIndex, _
+            MatrixPrinter.ComputeBlockPosition(paramIndex, _
                                         paramIndex, _
                                         diagRow, _
                                         diagCol)

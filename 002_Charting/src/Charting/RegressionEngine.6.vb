@@ -32,7 +32,7 @@ Partial Module RegressionEngine
         ' elsewhere goes through them.
         For R = 0 To regression.MC
             For K = 0 To regression.MC
-                MatrixPrinter.ComputeCellPosition(R, K, I, j)
+                MatrixPrinter.ComputeBlockPosition(R, K, I, j)
                 regression.IR(R, K) = I
                 regression.IC(R, K) = j
             Next K

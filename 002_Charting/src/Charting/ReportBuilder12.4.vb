@@ -34,7 +34,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 
                     'Rotate all the Loadings, not jsut the significant ones
 
-                    MatrixPrinter.MapIndices(
+                    MatrixPrinter.ComputeBlockPosition(
                                                         _rowIndex,
                                                         IntOption53,
                                                         IntOption52,

@@ -112,7 +112,7 @@ DO_OVER_4:
             ' Matrix03 restarts from Matrix04 before the terms are replayed.
             For _rowIndex = 1 To ColumnCount
                 For IntOption53 = _rowIndex To ColumnCount
-                    MatrixPrinter.MapIndex(_rowIndex, IntOption53, IntOption52, IntOption51)
+                    MatrixPrinter.ComputeBlockPosition(_rowIndex, IntOption53, IntOption52, IntOption51)
                     Matrix03(IntOption52, IntOption51) = Matrix04(IntOption52, IntOption51)
                 Next
             Next
@@ -216,7 +216,7 @@ DO_OVER_4:
             AppHelpers.Tick()
             For _rowIndex = 1 To ColumnCount
                 For IntOption53 = _rowIndex To ColumnCount
-                    MatrixPrinter.MapIndex(_rowIndex, IntOption53, IntOption52, IntOption51)
+                    MatrixPrinter.ComputeBlockPosition(_rowIndex, IntOption53, IntOption52, IntOption51)
                     If Math.Abs(Matrix03(IntOption52, IntOption51)) < ReportSettings.Tolerance Then
                         Matrix03(IntOption52, IntOption51) = 0.0#
                     End If

@@ -3,7 +3,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 
 	' Accumulate the means and the corrected cross-product sums over all valid rows
 	Private Sub SolveTableau()
-		MatrixPrinter.MapCell(ColumnCount, ColumnCount, IntOption60, IntOption59)
+		MatrixPrinter.ComputeBlockPosition(ColumnCount, ColumnCount, IntOption60, IntOption59)
 		MatrixPrinter.ComputeBlockPosition(ColumnCount, ColumnCount, IntOption36, IntOption35)
 		ReDim SeriesArray25(ColumnCount)
 		ReDim Matrix04(IntOption36, IntOption35)
@@ -41,7 +41,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 							' Only the upper triangle j >= i is accumulated. Means are updated
 							' after this loop, so every term here uses the old means.
 							For IntOption32 = IntOption104 To ColumnCount
-								MatrixPrinter.MapCell(IntOption32, IntOption104, IntOption52, IntOption51)
+								MatrixPrinter.ComputeBlockPosition(IntOption32, IntOption104, IntOption52, IntOption51)
 								Matrix04(IntOption52, IntOption51) = Matrix04(IntOption52, IntOption51) + RealOption24 * (SeriesArray25(IntOption32) - SeriesArray21(IntOption32))
 							Next
 						Else
@@ -58,7 +58,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 		IntOption31 = CInt(RealOption27)
 		For _rowIndex = 1 To ColumnCount
 			For IntOption53 = _rowIndex To ColumnCount
-				MatrixPrinter.MapCell(_rowIndex, IntOption53, IntOption52, IntOption51)
+				MatrixPrinter.ComputeBlockPosition(_rowIndex, IntOption53, IntOption52, IntOption51)
 				' Sums within tolerance of zero are zeroed before they are copied to Matrix03, the
 				' copy that sweeps modify.
 				If Math.Abs(Matrix04(IntOption52, IntOption51)) < ReportSettings.Tolerance Then
@@ -81,18 +81,18 @@ Partial Friend NotInheritable Class ReportBuilder12
 			' Variables with Assignments = -1 keep a zero coefficient and do not change the
 			' intercept.
 			If Assignments(IntOption104) > -1 Then
-				MatrixPrinter.MapCell(IntOption104, IntOption104, IntOption30, IntOption29)
+				MatrixPrinter.ComputeBlockPosition(IntOption104, IntOption104, IntOption30, IntOption29)
 				SeriesArray16(IntOption104) = 0
 				If Matrix02(IntOption30, IntOption29) <= ReportSettings.Tolerance Then
 					Matrix02(IntOption30, IntOption29) = 0
 				Else
-					MatrixPrinter.MapCell(ColumnCount, IntOption104, IntOption52, IntOption51)
+					MatrixPrinter.ComputeBlockPosition(ColumnCount, IntOption104, IntOption52, IntOption51)
 					SeriesArray16(IntOption104) = Matrix02(IntOption52, IntOption51) / Matrix02(IntOption30, IntOption29)
 					If IntOption104 <> IntOption72 Then
 						_rowIndex = IntOption104 + 1
 						For IntOption38 = _rowIndex To IntOption72
 							If Assignments(IntOption38) > -1 Then
-								MatrixPrinter.MapCell(IntOption38, IntOption104, IntOption28, IntOption27)
+								MatrixPrinter.ComputeBlockPosition(IntOption38, IntOption104, IntOption28, IntOption27)
 								SeriesArray16(IntOption104) = SeriesArray16(IntOption104) - SeriesArray16(IntOption38) * Matrix02(IntOption28, IntOption27) / Matrix02(IntOption30, IntOption29)
 							End If
 						Next
@@ -105,7 +105,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 		' 10 - 2 * 3 = 4.
 		For IntOption104 = 1 To IntOption72
 			If Assignments(IntOption104) > -1 Then
-				MatrixPrinter.MapCell(ColumnCount, IntOption104, IntOption28, IntOption27)
+				MatrixPrinter.ComputeBlockPosition(ColumnCount, IntOption104, IntOption28, IntOption27)
 				SeriesArray16(IntOption104) = Matrix02(IntOption28, IntOption27)
 				SeriesArray16(0) = SeriesArray16(0) - SeriesArray16(IntOption104) * SeriesArray21(IntOption104)
 			End If
@@ -114,7 +114,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 
 	' Sweep the matrix on the pivot variable and toggle its state
 	Private Sub InvertBasis()
-		MatrixPrinter.MapCell(IntOption58, IntOption58, IntOption26, IntOption25)
+		MatrixPrinter.ComputeBlockPosition(IntOption58, IntOption58, IntOption26, IntOption25)
 		RealOption22 = Matrix03(IntOption26, IntOption25)
 		' A pivot below tolerance, including zero or negative, leaves the matrix and the swept
 		' state unchanged and only sets the message.
@@ -124,13 +124,13 @@ Partial Friend NotInheritable Class ReportBuilder12
 		End If
 		For IntOption104 = 1 To ColumnCount
 			If Assignments(IntOption104) > -1 Then
-				MatrixPrinter.MapCell(IntOption104, IntOption58, IntOption24, IntOption23)
+				MatrixPrinter.ComputeBlockPosition(IntOption104, IntOption58, IntOption24, IntOption23)
 				Matrix03(IntOption24, IntOption23) = Matrix03(IntOption24, IntOption23) / RealOption22
 			End If
 		Next
 		For IntOption104 = 1 To ColumnCount
 			If Assignments(IntOption104) > -1 AndAlso IntOption104 <> IntOption58 Then
-				MatrixPrinter.MapCell(IntOption104, IntOption58, IntOption24, IntOption23)
+				MatrixPrinter.ComputeBlockPosition(IntOption104, IntOption58, IntOption24, IntOption23)
 				RealOption21 = Matrix03(IntOption24, IntOption23)
 				' Entries between variables in different swept states change sign across the
 				' diagonal. The index test decides whether this read crosses it.
@@ -140,9 +140,9 @@ Partial Friend NotInheritable Class ReportBuilder12
 				RealOption20 = RealOption22 * RealOption21
 				For IntOption38 = IntOption104 To ColumnCount
 					If Assignments(IntOption38) > -1 Then
-						MatrixPrinter.MapCell(IntOption104, IntOption38, IntOption52, IntOption51)
+						MatrixPrinter.ComputeBlockPosition(IntOption104, IntOption38, IntOption52, IntOption51)
 						If IntOption38 <> IntOption58 Then
-							MatrixPrinter.MapCell(IntOption38, IntOption58, IntOption22, IntOption21)
+							MatrixPrinter.ComputeBlockPosition(IntOption38, IntOption58, IntOption22, IntOption21)
 							RealOption19 = Matrix03(IntOption22, IntOption21)
 							If IntArray13(IntOption58) <> IntArray13(IntOption38) AndAlso IntOption38 < IntOption58 Then
 								RealOption19 = -RealOption19

@@ -163,7 +163,7 @@ Partial Friend NotInheritable Class ReportBuilder15
         ' MapIndex turns a row and column into the storage coordinates of the packed covariance
         ' matrix.
         For _handle = 1 To _column
-            MatrixPrinter.MapIndex(_handle, _handle, _channel, _tag)
+            MatrixPrinter.ComputeBlockPosition(_handle, _handle, _channel, _tag)
             ' Ticks only every 50 rows, so large matrices do not flood the progress update.
             If _handle Mod 50 = 0 Then
                 AppHelpers.Tick()
@@ -176,8 +176,8 @@ Partial Friend NotInheritable Class ReportBuilder15
             End If
             _values(_handle) = _gamma
             For _slot = _handle To _column
-                MatrixPrinter.MapIndex(_handle, _slot, _depth, _height)
-                MatrixPrinter.MapIndex(_slot, _slot, _width, _capacity)
+                MatrixPrinter.ComputeBlockPosition(_handle, _slot, _depth, _height)
+                MatrixPrinter.ComputeBlockPosition(_slot, _slot, _width, _capacity)
                 ' Only the last diagonal entry is kept in _denominator.
                 If _handle = _column And _slot = _column Then
                     _denominator = _covarianceMatrix(_depth, _height)
@@ -268,7 +268,7 @@ Partial Friend NotInheritable Class ReportBuilder15
         ' A diagonal covariance below the tolerance means no positive variance, and the first such
         ' variable is reported.
         For _loopIndex = 1 To _column
-            MatrixPrinter.MapIndex(_loopIndex, _loopIndex, _rowCursor, _columnIndex)
+            MatrixPrinter.ComputeBlockPosition(_loopIndex, _loopIndex, _rowCursor, _columnIndex)
             If _covarianceMatrix(_rowCursor, _columnIndex) < ReportSettings.Tolerance Then
                 MsgBox(_labels2(5) & StringTable2.GetText(&HC384) & _factors(_loopIndex).Var.VarNo & StringTable2.GetText(&HC384) & _labels2(8), MsgBoxStyle.OkOnly)
                 _position = -1
@@ -279,7 +279,7 @@ Partial Friend NotInheritable Class ReportBuilder15
 
         MatrixPrinter.ComputeBlockPosition(_column, _column, _rank, _iteration)
         AppHelpers.Tick()
-        MatrixPrinter.MapIndex(_column, _column, _sequence, _phase)
+        MatrixPrinter.ComputeBlockPosition(_column, _column, _sequence, _phase)
 
     End Sub
 

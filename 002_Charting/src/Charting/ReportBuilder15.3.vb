@@ -53,7 +53,7 @@ Partial Friend NotInheritable Class ReportBuilder15
                             _factor = _momentum * (_currentValue - _scaleFactors(_loopIndex)) / _limit
                             _coefficient = (_limit - _momentum) * _factor
                             For _section = _loopIndex To _variable
-                                MatrixPrinter.ComputeCellPosition(_section, _loopIndex, _depth, _height)
+                                MatrixPrinter.ComputeBlockPosition(_section, _loopIndex, _depth, _height)
                                 _covarianceMatrix(_depth, _height) = _covarianceMatrix(_depth, _height) + _coefficient * (_outcomes(_factors(_section).Var.VarNo) - _scaleFactors(_section))
                             Next _section
                         Else

@@ -105,7 +105,7 @@ Partial Friend NotInheritable Class ReportBuilder15
         ReportPrinter.SetPosition(_elementKind, 0, 0)
         For _loopIndex = 1 To _column
             ' Maps diagonal element (i, i) to its storage indices in _covarianceMatrix.
-            MatrixPrinter.GetCellPosition(_loopIndex, _loopIndex, _rowCursor, _columnIndex)
+            MatrixPrinter.ComputeBlockPosition(_loopIndex, _loopIndex, _rowCursor, _columnIndex)
             _mean = -1.7E+308
             ' Both conditions must hold for Sqrt to get a positive argument and a non-zero
             ' divisor. Otherwise the sentinel -1.7E+308 is printed.

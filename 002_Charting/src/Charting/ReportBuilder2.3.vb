@@ -134,7 +134,7 @@ Partial Friend NotInheritable Class ReportBuilder2
 		ReDim RowNorms(ColumnCount)
 		RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, Labels(16))
 		For OuterIndex = 1 To ColumnCount
-			MatrixPrinter.MapIndex(OuterIndex, OuterIndex, PivotColumn, PivotRow)
+			MatrixPrinter.ComputeBlockPosition(OuterIndex, OuterIndex, PivotColumn, PivotRow)
 			If OuterIndex Mod 50 = 0 Then
 				AppHelpers.Tick()
 			End If
@@ -146,8 +146,8 @@ Partial Friend NotInheritable Class ReportBuilder2
 			' Only the upper triangle is computed and then mirrored, so DesignMatrix stays
 			' symmetric.
 			For InnerIndex = OuterIndex To ColumnCount
-				MatrixPrinter.MapIndex(OuterIndex, InnerIndex, RowIndexB, ColIndexA)
-				MatrixPrinter.MapIndex(InnerIndex, InnerIndex, RowIndexA, KIndex)
+				MatrixPrinter.ComputeBlockPosition(OuterIndex, InnerIndex, RowIndexB, ColIndexA)
+				MatrixPrinter.ComputeBlockPosition(InnerIndex, InnerIndex, RowIndexA, KIndex)
 				' DegreesOfFreedom is read from the last diagonal cell, the one MapIndex returns
 				' for (ColumnCount, ColumnCount).
 				If OuterIndex = ColumnCount And InnerIndex = ColumnCount Then

@@ -81,7 +81,7 @@ Partial Friend NotInheritable Class ReportBuilder2
         AppHelpers.Tick()
 
         For LoopIndex = 1 To ColumnCount
-            MatrixPrinter.LocateCell(LoopIndex, LoopIndex, SampleIndex, ColumnNumber)
+            MatrixPrinter.ComputeBlockPosition(LoopIndex, LoopIndex, SampleIndex, ColumnNumber)
             ' Each diagonal cell is the weighted sum of squared deviations of one variable. Below
             ' the tolerance the variable is treated as constant and the routine stops. This relies
             ' on CorrelationMatrix already holding the accumulated sums.
@@ -97,7 +97,7 @@ Partial Friend NotInheritable Class ReportBuilder2
         AppHelpers.Tick()
         MatrixPrinter.ComputeBlockPosition(ColumnCount, ColumnCount, _rangeEndB, _rangeEndA)
         AppHelpers.Tick()
-        MatrixPrinter.LocateCell(ColumnCount, ColumnCount, _blockEndA, _blockEndB)
+        MatrixPrinter.ComputeBlockPosition(ColumnCount, ColumnCount, _blockEndA, _blockEndB)
 	End Sub
 
 	Private Sub ComputeStatistics()
@@ -179,7 +179,7 @@ Partial Friend NotInheritable Class ReportBuilder2
                             ' Only cells with _innerIndex >= LoopIndex are accumulated, which is
                             ' one triangle of the symmetric matrix.
                             For _innerIndex = LoopIndex To LastGroupIndex
-                                MatrixPrinter.LocateCell(_innerIndex, LoopIndex, RowIndexB, ColIndexA)
+                                MatrixPrinter.ComputeBlockPosition(_innerIndex, LoopIndex, RowIndexB, ColIndexA)
                                 ' Means(_innerIndex) must still hold its value from before this
                                 ' row. It does, because each mean is updated only after its own
                                 ' column of cross-products, and later variables are reached after

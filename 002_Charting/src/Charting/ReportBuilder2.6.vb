@@ -24,7 +24,7 @@ Partial Friend NotInheritable Class ReportBuilder2
 		For LoopIndex = 1 To ColumnCount
 			' The diagonal entry for each variable is looked up through GetMatrixIndex rather than
 			' indexed as (LoopIndex, LoopIndex) directly.
-			MatrixPrinter.GetMatrixIndex(LoopIndex, LoopIndex, SampleIndex, ColumnNumber)
+			MatrixPrinter.ComputeBlockPosition(LoopIndex, LoopIndex, SampleIndex, ColumnNumber)
 			StdDev = -1.7E+308
 			' The diagonal is divided by n - 1 and square-rooted; for example, 18 with SampleCount
 			' 10 gives Sqrt(2) ≈ 1.414. A non-positive entry or SampleCount <= 1 leaves StdDev at
