@@ -210,7 +210,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 				' On multiples of 1000, Tick runs twice, here and in the 500 check.
 				If CurrentIndex Mod 1000 = 0 Then
 					AppHelpers.Tick()
-					NotesWriter.AppendNote(Panel.RichTextBox_Notes, ResourceStrings.GetString(268331) & CurrentIndex)
+					RichTextHelper.AppendNote(Panel.RichTextBox_Notes, ResourceStrings.GetString(268331) & CurrentIndex)
 				End If
 
 				If CurrentIndex Mod 500 = 0 Then
@@ -284,7 +284,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 
 			If CurrentIndex Mod 1000 = 0 Then
 				AppHelpers.Tick()
-				NotesWriter.AppendNote(Panel.RichTextBox_Notes, ResourceStrings.GetString(268331) & CurrentIndex)
+				RichTextHelper.AppendNote(Panel.RichTextBox_Notes, ResourceStrings.GetString(268331) & CurrentIndex)
 			End If
 
 			ProcessRow()

@@ -18,7 +18,7 @@ Partial Module BoxPlotModule
 
 		tempobject = SP
         ' This call is late-bound, so SP must expose OutputTextBox at run time.
-        NotesWriter.AppendNote(tempobject.OutputTextBox, SPInStruc.SPL.OutMsg)
+        RichTextHelper.AppendNote(tempobject.OutputTextBox, SPInStruc.SPL.OutMsg)
 
 		' With no rows, no graph is counted, no file name is reserved and nothing is drawn.
 		If SPInStruc.SPL.NumRows > 0 Then

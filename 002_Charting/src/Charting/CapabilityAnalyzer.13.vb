@@ -3,7 +3,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 
         Private Sub BuildReport2()
             Dim notesPanel As BRAVATRO.PanelFrm = _panelForm
-            NotesWriter.AppendNote(notesPanel.RichTextBox_Notes, _captions(139))
+            RichTextHelper.AppendNote(notesPanel.RichTextBox_Notes, _captions(139))
             _heType.TitleRuler = _rulers(6)
             ReportPrinter.PrintReport(_heType)
             ReportPrinter.ApplyTabsToSelection(_rulers(1), _heType)

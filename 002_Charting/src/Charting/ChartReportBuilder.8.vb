@@ -33,7 +33,7 @@ Namespace Charting
 
             ' INITIALIZE
             Tolerances.PageLayout.ColumnCount = 25
-            NotesWriter.AppendNote(Panel.RichTextBox_Notes, Messages(20))
+            RichTextHelper.AppendNote(Panel.RichTextBox_Notes, Messages(20))
 
             '------ HEADINGS -------------------------------
             Report.TitleRuler = _rulers(6)

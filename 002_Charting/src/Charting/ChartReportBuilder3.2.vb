@@ -8,8 +8,8 @@ Partial Friend NotInheritable Class ChartReportBuilder3
     Private Sub BuildReport()
         ' Page numbering restarts at zero before any chart or note is written.
         Tolerances.PageLayout.PageIndex = 0
-        NotesWriter.AppendNote(_panel.RichTextBox_Notes, AxisLabels(33))
-        NotesWriter.AppendNote(_panel.RichTextBox_Notes, AxisLabels(46))
+        RichTextHelper.AppendNote(_panel.RichTextBox_Notes, AxisLabels(33))
+        RichTextHelper.AppendNote(_panel.RichTextBox_Notes, AxisLabels(46))
 
         If IterationCount = 2 Then
             If _chartParams.ShowXBARplot Then
@@ -22,7 +22,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
             End If
             Degrees = 1
             If PointIndices(1) > 0 Then
-                NotesWriter.AppendNote(_panel.RichTextBox_Notes, AxisLabels(138))
+                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, AxisLabels(138))
                 HeKind.PictureSizeFlag = 1
                 If _chartParams.InputType = 1 Then
                     If _chartParams.CalcRows.RowKeepMethod = 0 Then
@@ -77,7 +77,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
                     Footnote = Caption
                 End If
                 If PointIndices(2) > 0 Then
-                    NotesWriter.AppendNote(_panel.RichTextBox_Notes, AxisLabels(138))
+                    RichTextHelper.AppendNote(_panel.RichTextBox_Notes, AxisLabels(138))
                     HeKind.PictureSizeFlag = 1
 
                     ' Only slot 1 is filled, matching the section count of 1 passed below.

@@ -17,7 +17,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub PrepareData()
-        NotesWriter.AppendNote(_panel.RichTextBox_Notes, _messages(33))
+        RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(33))
         ReDim _counts(0)
         ' Factors are indexed from 1, so these arrays hold at most seven factors.
         ReDim _levels(7)
@@ -46,7 +46,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
             ' files.
             If _caseIndex Mod 1000 = 0 Then
                 AppHelpers.Tick()
-                NotesWriter.AppendNote(_panel.RichTextBox_Notes, ResourceStrings.GetString(268331) & CStr(_caseIndex))
+                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, ResourceStrings.GetString(268331) & CStr(_caseIndex))
             End If
             If ConditionChecker.TryAdvance(_caseIndex) Then
                 ExportHelpers.ApplyRowValues(_caseIndex, _designSize, _valueItems, _rawValues, _offsetIndex)
@@ -92,7 +92,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
             End If
             If _levelCount > 0 Then
                 AppHelpers.Tick()
-                NotesWriter.AppendNote(_panel.RichTextBox_Notes, ResourceStrings.GetString(996792))
+                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, ResourceStrings.GetString(996792))
                 Select Case _factors(_index).Var.DataType
                     Case ValueModule.DataKind.Ascending2, ValueModule.DataKind.Text2
                         ReDim _pendingItems(_levelCount)

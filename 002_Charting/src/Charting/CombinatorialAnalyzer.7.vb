@@ -9,7 +9,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
         Dim mv() As Double
         Dim mnv() As Double
 
-        NotesWriter.AppendNote(_panel.RichTextBox_Notes, _messages(78))
+        RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(78))
         Phase = 2
         ' Copies indices 0 to _lowIndex of _baseValues2 and _cellValues, because Calculate runs
         ' before the values are restored at the end.
@@ -138,7 +138,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
 
         Next Index
 
-        NotesWriter.AppendNote(_panel.RichTextBox_Notes, _messages(79))
+        RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(79))
 
         _resultStage = 1
         For Index = 1 To VocabSize

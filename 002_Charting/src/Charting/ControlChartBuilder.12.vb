@@ -3,7 +3,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
     Private Sub BuildNotesReport()
         'Print the table for results for one variable.
 
-        NotesWriter.AppendNote(_panel.RichTextBox_Notes, _messages(139))
+        RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(139))
 
         Header.TitleRuler = _rulers(6)
 

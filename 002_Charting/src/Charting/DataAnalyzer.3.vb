@@ -18,7 +18,7 @@ Partial Friend NotInheritable Class DataAnalyzer
             ' Reports progress and keeps the UI responsive every 1000 rows.
             If Me.CurrentRow Mod 1000 = 0 Then
                 AppHelpers.Tick()
-                NotesWriter.AppendNote(Me._panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(Me.CurrentRow) & StringTable2.GetText(975255) & CStr(Me.SkippedCount) & StringTable2.GetText(975266) & CStr(Me.ProcessedCount))
+                RichTextHelper.AppendNote(Me._panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(Me.CurrentRow) & StringTable2.GetText(975255) & CStr(Me.SkippedCount) & StringTable2.GetText(975266) & CStr(Me.ProcessedCount))
             End If
             Me.ItemCount += 1
             Me.TransformValues()
@@ -142,7 +142,7 @@ Partial Friend NotInheritable Class DataAnalyzer
         For Me.CurrentRow = 1 To Me._recordCount
             If Me.CurrentRow Mod 1000 = 0 Then
                 AppHelpers.Tick()
-                NotesWriter.AppendNote(Me._panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(Me.CurrentRow) & StringTable2.GetText(975255) & CStr(Me.SkippedCount) & StringTable2.GetText(975266) & CStr(Me.ProcessedCount))
+                RichTextHelper.AppendNote(Me._panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(Me.CurrentRow) & StringTable2.GetText(975255) & CStr(Me.SkippedCount) & StringTable2.GetText(975266) & CStr(Me.ProcessedCount))
             End If
             Me._records(Me.CurrentRow).Cluster1 = Me._records(Me.CurrentRow).InitialCluster
         Next

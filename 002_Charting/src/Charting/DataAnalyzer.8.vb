@@ -3,7 +3,7 @@ Partial Friend NotInheritable Class DataAnalyzer
 
     Private Sub WriteSection()
 
-        NotesWriter.AppendNote(_panel.RichTextBox_Notes, _messages(2))
+        RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(2))
 
         ' Mode 3 prints rows Limit to MinCases and any other mode prints rows 1 to BinCount. If
         ' the start is past the end, the loop is skipped, so no header is written and only Commit
@@ -74,7 +74,7 @@ Partial Friend NotInheritable Class DataAnalyzer
 
     Private Sub WriteSummaryTable()
 
-        NotesWriter.AppendNote(_panel.RichTextBox_Notes, _messages(22))
+        RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(22))
 
         Tolerances.PageLayout.ColumnCount = 7 + VariableTotal
         StepCount = 0
@@ -162,7 +162,7 @@ Partial Friend NotInheritable Class DataAnalyzer
             Exit Sub
         End If
 
-        NotesWriter.AppendNote(_panel.RichTextBox_Notes, _messages(49))
+        RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(49))
 
         FieldWidths(1) = 1
 
@@ -171,7 +171,7 @@ Partial Friend NotInheritable Class DataAnalyzer
             ' A progress note is added every 1000 records, at 1000, 2000 and so on.
             If PositiveCount Mod 1000 = 0 Then
                 AppHelpers.Tick()
-                NotesWriter.AppendNote(_panel.RichTextBox_Notes, ResourceStrings.GetString(268331) & CStr(PositiveCount))
+                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, ResourceStrings.GetString(268331) & CStr(PositiveCount))
             End If
             ExportHelpers.EncodeCells(_records(PositiveCount).CellCount, 1, 1, _records(PositiveCount).CurrentRow, FieldWidths, PairCounts)
         Next
@@ -186,7 +186,7 @@ Partial Friend NotInheritable Class DataAnalyzer
 
         Tolerances.PageLayout.PageIndex = 0
 
-        NotesWriter.AppendNote(_panel.RichTextBox_Notes, _messages(33))
+        RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(33))
 
         ' Sections appear in the report in this order, and each one is written only when its count
         ' is nonzero.

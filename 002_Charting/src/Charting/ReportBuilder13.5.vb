@@ -13,7 +13,7 @@ Namespace Charting
         ''' </summary>
         Private Sub ComputeCapability()
             Dim isMissing As Boolean
-            NotesWriter.AppendNote(_panel.RichTextBox_Notes, _columnLabels(135))
+            RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _columnLabels(135))
             For _segmentNumber = 1 To _minorTickCount
                 If _chartParams.FixedMeanInt Then
                     _chartParams.Mean(_segmentNumber) = _meanTable(_segmentNumber, 0)
@@ -41,7 +41,7 @@ Namespace Charting
                     ' tick.
                     If _observationIndex Mod 1000 = 0 Then
                         AppHelpers.Tick()
-                        NotesWriter.AppendNote(_panel.RichTextBox_Notes, ResourceStrings.GetString(268331) & _observationIndex)
+                        RichTextHelper.AppendNote(_panel.RichTextBox_Notes, ResourceStrings.GetString(268331) & _observationIndex)
                     End If
                     If _bars(_observationIndex).Segment = _segmentNumber Then
                         ' A nonzero run count from Xruns, or else Rruns, keeps a bar out of the

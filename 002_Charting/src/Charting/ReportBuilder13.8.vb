@@ -12,7 +12,7 @@ Namespace Charting
             Dim inCount As Integer
             Dim inPercent, expectedInPercent, specRange As Double
 
-            NotesWriter.AppendNote(_panel.RichTextBox_Notes, ResourceStrings.GetString(662724))
+            RichTextHelper.AppendNote(_panel.RichTextBox_Notes, ResourceStrings.GetString(662724))
             TitleBlock.TitleRuler = _rulers(6)
             ReportPrinter.ApplyTabsToSelection(_rulers(1), TitleBlock)
             ' Each section sets its own column count right before PrintReport (32 here, then 12

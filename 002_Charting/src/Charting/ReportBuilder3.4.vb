@@ -5,7 +5,7 @@ Partial Friend NotInheritable Class ReportBuilder3
 
         ' Page numbering starts over before any section is added.
         Tolerances.PageLayout.PageIndex = 0
-        NotesWriter.AppendNote(OutputPanel.RichTextBox_Notes, Messages(7))
+        RichTextHelper.AppendNote(OutputPanel.RichTextBox_Notes, Messages(7))
 
         If _topPad <> 0 Then AddFactorSection()
 
@@ -35,7 +35,7 @@ Partial Friend NotInheritable Class ReportBuilder3
             For _precision = 1 To HalfColumnCount
                 For _sampleCount = 1 To HalfColumnCount
                     _columnCount += 1
-                    NotesWriter.AppendNote(OutputPanel.RichTextBox_Notes, Messages(3) & ResourceStrings.GetString(50052) & _columnCount)
+                    RichTextHelper.AppendNote(OutputPanel.RichTextBox_Notes, Messages(3) & ResourceStrings.GetString(50052) & _columnCount)
                     BuildScatterPlot()
                     ' The first error stops the whole report at once, including the remaining
                     ' plots and FillGroupCells.
@@ -61,7 +61,7 @@ Partial Friend NotInheritable Class ReportBuilder3
 
         ReportPrinter.AddSection(27, 27, PageCount, Sections)
 
-        NotesWriter.AppendNote(OutputPanel.RichTextBox_Notes, Messages(2))
+        RichTextHelper.AppendNote(OutputPanel.RichTextBox_Notes, Messages(2))
 
         Tolerances.PageLayout.ColumnCount = 7 + BlockRowStart
 
@@ -170,7 +170,7 @@ Partial Friend NotInheritable Class ReportBuilder3
 
         ReportPrinter.AddSection(51, 51, PageCount, Sections)
 
-        NotesWriter.AppendNote(OutputPanel.RichTextBox_Notes, Messages(2))
+        RichTextHelper.AppendNote(OutputPanel.RichTextBox_Notes, Messages(2))
 
         Tolerances.PageLayout.ColumnCount = HalfColumnCount + 4
 

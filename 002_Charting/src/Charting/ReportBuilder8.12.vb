@@ -3,7 +3,7 @@ Namespace Charting
 
         Private Sub BuildReport2()
 
-            NotesWriter.AppendNote(Panel.RichTextBox_Notes, StringTable2.GetText(871885))
+            RichTextHelper.AppendNote(Panel.RichTextBox_Notes, StringTable2.GetText(871885))
 
             ' The extremes are seeded at opposite ends of the Double range so the first real value
             ' replaces both.
@@ -37,7 +37,7 @@ Namespace Charting
                 ' Progress is reported only every tenth row.
                 If Stride Mod 10 = 0 Then
                     AppHelpers.Tick()
-                    NotesWriter.AppendNote(Panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(Stride))
+                    RichTextHelper.AppendNote(Panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(Stride))
                 End If
 
                 If ConditionChecker.TryAdvance(Stride) Then
@@ -146,7 +146,7 @@ Namespace Charting
             For Stride = 1 To Order
                 If Stride Mod 10 = 0 Then
                     AppHelpers.Tick()
-                    NotesWriter.AppendNote(Panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(Stride))
+                    RichTextHelper.AppendNote(Panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(Stride))
                 End If
 
                 ' This pass must follow the mean calculation, because each deviation is measured
@@ -217,7 +217,7 @@ Namespace Charting
             For Stride = 1 To Order
                 If Stride Mod 10 = 0 Then
                     AppHelpers.Tick()
-                    NotesWriter.AppendNote(Panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(Stride))
+                    RichTextHelper.AppendNote(Panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(Stride))
                 End If
 
                 If _dataPoints(Stride).Cells = 1 Then
