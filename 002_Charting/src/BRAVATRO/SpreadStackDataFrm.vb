@@ -193,7 +193,7 @@ Public NotInheritable Class SpreadStackDataFrm
                 ' when column names are stored. With 2 label columns and names stored it is 1 + 2
                 ' + 1 = 4 columns wide.
                 .ReplicateColumn = 1 + .TotalNumLabelColumns + If(.StoreColNamesAsLabels, 1, 0)
-                .FirstResultColIndex = ParserHelpers.ParseColumnIndex(0, Trim(Me.TextBox_FirstResultVar.Text))
+                .FirstResultColIndex = ParserHelpers.ParseVariable(0, Trim(Me.TextBox_FirstResultVar.Text))
                 ' Last column of the result block. A block of 4 starting at column 5 covers
                 ' columns 5 to 8.
                 .LowestColAfterStack = .FirstResultColIndex + .ReplicateColumn - 1

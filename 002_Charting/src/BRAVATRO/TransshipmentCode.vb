@@ -282,7 +282,7 @@ Namespace BRAVATRO
         Private Sub AddFactor(ByRef Factor As StatisticalTypes.FactorType(), ByRef I As Integer, ByRef NF As Integer, ByRef Fields As PlotData.VariableInfo())
             ' An unknown name (FV not above zero) adds nothing and leaves NF unchanged. Factor
             ' must already have room for NF + 1.
-            Dim FV As Integer = ParserHelpers.FindVariable(0, Fields(I).Names(0))
+            Dim FV As Integer = ParserHelpers.ParseVariable(0, Fields(I).Names(0))
             If FV > 0 Then
                 NF = NF + 1
                 Factor(NF).Var.VarNo = FV

@@ -30,7 +30,7 @@ Module ArgumentReader
                 End If
 
             Case 2
-                variable.VarNo = ParserHelpers.DeclareVar(0, info(variableIndex).Control(0))
+                variable.VarNo = ParserHelpers.ParseVariable(0, info(variableIndex).Control(0))
 
                 ' A VarNo of 0 or a row below 1 yields no value. value is assigned before the
                 ' missing test, so it can change even when found stays 0.
@@ -68,7 +68,7 @@ Module ArgumentReader
                 End If
 
             Case 2
-                variable.VarNo = ParserHelpers.DeclareVar(0, info(variableIndex).Control(0))
+                variable.VarNo = ParserHelpers.ParseVariable(0, info(variableIndex).Control(0))
 
                 If variable.VarNo <> 0 Then
                     variable.Row = 1
@@ -102,7 +102,7 @@ Module ArgumentReader
                 End If
 
             Case 3
-                variable.VarNo = ParserHelpers.DeclareVar(0, info(variableIndex).Control(0))
+                variable.VarNo = ParserHelpers.ParseVariable(0, info(variableIndex).Control(0))
 
                 If variable.VarNo <> 0 Then
                     variable.Row = 1
@@ -157,7 +157,7 @@ Module ArgumentReader
                 Next index
 
             Case 2
-                variable.VarNo = ParserHelpers.DeclareVar(0, info(variableIndex).Control(0))
+                variable.VarNo = ParserHelpers.ParseVariable(0, info(variableIndex).Control(0))
 
                 If variable.VarNo <> 0 Then
 

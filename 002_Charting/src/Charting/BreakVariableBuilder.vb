@@ -17,14 +17,14 @@ Namespace Charting
             breakParm.MaxBreaks = 8
             ' Slot 0 is never filled. An index of 0, or a parsed number not above 0, leaves the
             ' slot at 0, and the loop below skips it.
-            If breakA > 0 Then breakVarNos(1) = ParserHelpers.ParseIndex(0, variables(breakA).Values(0)) 'value of index for Break A
-            If breakX > 0 Then breakVarNos(2) = ParserHelpers.ParseIndex(0, variables(breakX).Values(0)) 'value of index for Break X
-            If breakM > 0 Then breakVarNos(3) = ParserHelpers.ParseIndex(0, variables(breakM).Values(0)) 'value of index for Break M
-            If breakR > 0 Then breakVarNos(4) = ParserHelpers.ParseIndex(0, variables(breakR).Values(0)) 'value of index for Break R
-            If breakZ > 0 Then breakVarNos(5) = ParserHelpers.ParseIndex(0, variables(breakZ).Values(0)) 'value of index for Break Z
-            If breakA2 > 0 Then breakVarNos(6) = ParserHelpers.ParseIndex(0, variables(breakA2).Values(0)) 'value of index for Break A2
-            If breakX2 > 0 Then breakVarNos(7) = ParserHelpers.ParseIndex(0, variables(breakX2).Values(0)) 'value of index for Break X2
-            If breakR2 > 0 Then breakVarNos(8) = ParserHelpers.ParseIndex(0, variables(breakR2).Values(0)) 'value of index for Break R2
+            If breakA > 0 Then breakVarNos(1) = ParserHelpers.ParseVariable(0, variables(breakA).Values(0)) 'value of index for Break A
+            If breakX > 0 Then breakVarNos(2) = ParserHelpers.ParseVariable(0, variables(breakX).Values(0)) 'value of index for Break X
+            If breakM > 0 Then breakVarNos(3) = ParserHelpers.ParseVariable(0, variables(breakM).Values(0)) 'value of index for Break M
+            If breakR > 0 Then breakVarNos(4) = ParserHelpers.ParseVariable(0, variables(breakR).Values(0)) 'value of index for Break R
+            If breakZ > 0 Then breakVarNos(5) = ParserHelpers.ParseVariable(0, variables(breakZ).Values(0)) 'value of index for Break Z
+            If breakA2 > 0 Then breakVarNos(6) = ParserHelpers.ParseVariable(0, variables(breakA2).Values(0)) 'value of index for Break A2
+            If breakX2 > 0 Then breakVarNos(7) = ParserHelpers.ParseVariable(0, variables(breakX2).Values(0)) 'value of index for Break X2
+            If breakR2 > 0 Then breakVarNos(8) = ParserHelpers.ParseVariable(0, variables(breakR2).Values(0)) 'value of index for Break R2
 
             breakParm.NumBreakVars = 0
             For breakIndex = 1 To breakParm.MaxBreaks
@@ -70,14 +70,14 @@ Namespace Charting
             ' slots 0 to 8 only, so the count is expected in 0..8. A count of 0 or less gives no
             ' breaking variables.
             numBreaks = CInt(variables(countIndex).Values(0))
-            If break1 > 0 And numBreaks >= 1 Then breakVarNos(1) = ParserHelpers.ParseIndex(0, variables(break1).Values(0))
-            If break2 > 0 And numBreaks >= 2 Then breakVarNos(2) = ParserHelpers.ParseIndex(0, variables(break2).Values(0))
-            If break3 > 0 And numBreaks >= 3 Then breakVarNos(3) = ParserHelpers.ParseIndex(0, variables(break3).Values(0))
-            If break4 > 0 And numBreaks >= 4 Then breakVarNos(4) = ParserHelpers.ParseIndex(0, variables(break4).Values(0))
-            If break5 > 0 And numBreaks >= 5 Then breakVarNos(5) = ParserHelpers.ParseIndex(0, variables(break5).Values(0))
-            If break6 > 0 And numBreaks >= 6 Then breakVarNos(6) = ParserHelpers.ParseIndex(0, variables(break6).Values(0))
-            If break7 > 0 And numBreaks >= 7 Then breakVarNos(7) = ParserHelpers.ParseIndex(0, variables(break7).Values(0))
-            If break8 > 0 And numBreaks >= 8 Then breakVarNos(8) = ParserHelpers.ParseIndex(0, variables(break8).Values(0))
+            If break1 > 0 And numBreaks >= 1 Then breakVarNos(1) = ParserHelpers.ParseVariable(0, variables(break1).Values(0))
+            If break2 > 0 And numBreaks >= 2 Then breakVarNos(2) = ParserHelpers.ParseVariable(0, variables(break2).Values(0))
+            If break3 > 0 And numBreaks >= 3 Then breakVarNos(3) = ParserHelpers.ParseVariable(0, variables(break3).Values(0))
+            If break4 > 0 And numBreaks >= 4 Then breakVarNos(4) = ParserHelpers.ParseVariable(0, variables(break4).Values(0))
+            If break5 > 0 And numBreaks >= 5 Then breakVarNos(5) = ParserHelpers.ParseVariable(0, variables(break5).Values(0))
+            If break6 > 0 And numBreaks >= 6 Then breakVarNos(6) = ParserHelpers.ParseVariable(0, variables(break6).Values(0))
+            If break7 > 0 And numBreaks >= 7 Then breakVarNos(7) = ParserHelpers.ParseVariable(0, variables(break7).Values(0))
+            If break8 > 0 And numBreaks >= 8 Then breakVarNos(8) = ParserHelpers.ParseVariable(0, variables(break8).Values(0))
 
             breakParm.NumBreakVars = 0
             For breakIndex = 1 To numBreaks
@@ -121,7 +121,7 @@ Namespace Charting
             For breakIndex = 1 To breakParm.MaxBreaks
                 ' VarNo is turned back into text and parsed again. The result must be above 0 for
                 ' the entry to be kept below.
-                breakVarNos(breakIndex) = ParserHelpers.ParseIndex(0, parsedFactors(breakIndex).Var.VarNo.ToString)
+                breakVarNos(breakIndex) = ParserHelpers.ParseVariable(0, parsedFactors(breakIndex).Var.VarNo.ToString)
             Next
             'reset NumBreakVars
             breakParm.NumBreakVars = 0

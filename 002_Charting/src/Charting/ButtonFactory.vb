@@ -248,5 +248,10 @@ Partial Module ButtonFactory
 
     End Sub
 
+    ''' <summary>True when a setting's text holds nothing but blanks.</summary>
+    Public Function IsBlank(ByVal text As String) As Boolean
+        Return Len(Trim(text)) = 0
+    End Function
+
 End Module
 End Namespace

@@ -221,7 +221,7 @@ Namespace Charting
             Dim i As Integer
             Dim j As Integer
             Dim k As Integer
-            sourceColumn = ParserHelpers.ParseColumnReference(0, inner)
+            sourceColumn = ParserHelpers.ParseVariable(0, inner)
             If sourceColumn <= 0 Then
                 errorText = StringTable2.GetText(523501)
                 Exit Sub

@@ -220,10 +220,10 @@ Namespace Charting
                 ' Turns a confidence percentage into a tail fraction. For example, 95 becomes
                 ' 0.05.
                 .FPT.Alpha = ((100 - .FPT.Alpha) / 100)
-                .StoreYhat = ParserHelpers.ParseToggle(0, Cells(83).Values(0))
-                .StoreResid = ParserHelpers.ParseToggle(0, Cells(84).Values(0))
-                .StoreLCL = ParserHelpers.ParseToggle(0, Cells(85).Values(0))
-                .StoreUCL = ParserHelpers.ParseToggle(0, Cells(86).Values(0))
+                .StoreYhat = ParserHelpers.ParseVariable(0, Cells(83).Values(0))
+                .StoreResid = ParserHelpers.ParseVariable(0, Cells(84).Values(0))
+                .StoreLCL = ParserHelpers.ParseVariable(0, Cells(85).Values(0))
+                .StoreUCL = ParserHelpers.ParseVariable(0, Cells(86).Values(0))
                 ' This is zero only when all four store toggles are zero.
                 .StoreFlag = .StoreYhat + .StoreResid + .StoreLCL + .StoreUCL
                 .ShowProbPlotRaw = CInt(Cells(89).Values(0))

@@ -166,10 +166,10 @@ NotInheritable Partial Friend Class FitReportWriter
         ' The cell holds a confidence level in percent and Alpha becomes the tail probability, so
         ' 95 gives 0.05.
         d.FPT.Alpha = (100 - d.FPT.Alpha) / 100
-        d.StoreYhat = ParserHelpers.ReadFlag(0, Cells(83).Values(0))
-        d.StoreResid = ParserHelpers.ReadFlag(0, Cells(84).Values(0))
-        d.StoreLCL = ParserHelpers.ReadFlag(0, Cells(85).Values(0))
-        d.StoreUCL = ParserHelpers.ReadFlag(0, Cells(86).Values(0))
+        d.StoreYhat = ParserHelpers.ParseVariable(0, Cells(83).Values(0))
+        d.StoreResid = ParserHelpers.ParseVariable(0, Cells(84).Values(0))
+        d.StoreLCL = ParserHelpers.ParseVariable(0, Cells(85).Values(0))
+        d.StoreUCL = ParserHelpers.ParseVariable(0, Cells(86).Values(0))
         ' Sum of the four store flags; with 0/1 flags it is zero only when nothing is to be
         ' stored.
         d.StoreFlag = d.StoreYhat + d.StoreResid + d.StoreLCL + d.StoreUCL

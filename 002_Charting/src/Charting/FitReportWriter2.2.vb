@@ -282,10 +282,10 @@ Namespace Charting
                 ' (100 - 95) / 100 = 0.05.
                 .FPT.Alpha = (100 - .FPT.Alpha) / 100
 
-                .StoreYhat = ParserHelpers.ParseStoreColumn(0, _settingCells(83).Values(0))
-                .StoreResid = ParserHelpers.ParseStoreColumn(0, _settingCells(84).Values(0))
-                .StoreLCL = ParserHelpers.ParseStoreColumn(0, _settingCells(85).Values(0))
-                .StoreUCL = ParserHelpers.ParseStoreColumn(0, _settingCells(86).Values(0))
+                .StoreYhat = ParserHelpers.ParseVariable(0, _settingCells(83).Values(0))
+                .StoreResid = ParserHelpers.ParseVariable(0, _settingCells(84).Values(0))
+                .StoreLCL = ParserHelpers.ParseVariable(0, _settingCells(85).Values(0))
+                .StoreUCL = ParserHelpers.ParseVariable(0, _settingCells(86).Values(0))
 
                 .StoreFlag = .StoreYhat + .StoreResid + .StoreLCL + .StoreUCL
 

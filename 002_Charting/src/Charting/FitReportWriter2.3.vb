@@ -140,8 +140,8 @@ Namespace Charting
             d.FmtPct = FormatHelpers.GetNumberFormat(_settingCells(126).Values(0), d.Dbl)
 
             d.VariableNames = CInt(_settingCells(52).Values(0))
-            d.YVar = ParserHelpers.FindVariableNumber(1, _settingCells(1).Values(0))
-            d.XVar = ParserHelpers.FindVariableNumber(1, _settingCells(3).Values(0))
+            d.YVar = ParserHelpers.ParseVariable(1, _settingCells(1).Values(0))
+            d.XVar = ParserHelpers.ParseVariable(1, _settingCells(3).Values(0))
 
             ' Percentiles are accepted between 1e-14 and 99.999999999999. Each one is divided by
             ' 100 before conversion, for example 95 becomes 0.95.

@@ -180,10 +180,10 @@ Partial Friend NotInheritable Class FitReportWriter2
     ' = 0.05.
     d.FPT.Alpha = (100.0# - d.FPT.Alpha) / 100.0#
     'Miscellaneous storage
-    d.StoreYhat = ParserHelpers.GetNewVar(0, _settingCells(83).Values(0))
-    d.StoreResid = ParserHelpers.GetNewVar(0, _settingCells(84).Values(0))
-    d.StoreLCL = ParserHelpers.GetNewVar(0, _settingCells(85).Values(0))
-    d.StoreUCL = ParserHelpers.GetNewVar(0, _settingCells(86).Values(0))
+    d.StoreYhat = ParserHelpers.ParseVariable(0, _settingCells(83).Values(0))
+    d.StoreResid = ParserHelpers.ParseVariable(0, _settingCells(84).Values(0))
+    d.StoreLCL = ParserHelpers.ParseVariable(0, _settingCells(85).Values(0))
+    d.StoreUCL = ParserHelpers.ParseVariable(0, _settingCells(86).Values(0))
     d.StoreFlag = d.StoreYhat + d.StoreResid + d.StoreLCL + d.StoreUCL
 
     d.ShowProbPlotRaw = _settingCells(89).Values(0)

@@ -860,5 +860,14 @@ LZ:
       End If
 
    End Sub
+
+   ''' <summary>Shows the wait cursor while a procedure window is made.</summary>
+   Private Sub HourglassOn()
+      Cursor.Current = Cursors.WaitCursor
+   End Sub
+
+   Private Sub HourglassOff()
+      Cursor.Current = Cursors.Default
+   End Sub
 End Module
 End Namespace

@@ -872,5 +872,18 @@ F_OK:
         Next
         count = LineParser.GetColumnCount(result, "@@@", parts)
     End Sub
+
+    ''' <summary>
+    ''' The variable a setting names: the first column of spec (a column number or name, as
+    ''' ParseIndexList reads them), 0 when it names none.
+    ''' </summary>
+    Public Function ParseVariable(ByVal mustMatch As Integer, ByVal spec As String) As Integer
+        Dim count As Integer
+        Dim indices() As Integer
+        ParseIndexList(mustMatch, spec, ReportSettings.SortColumnIndex, count, indices, True)
+        If count >= 1 Then Return indices(1)
+        Return 0
+    End Function
+
 End Module
 End Namespace

@@ -4,7 +4,6 @@ Partial Module RichTextHelper
 
     ''' <summary>Adds a note as a line of its own at the end of the box and scrolls to it.</summary>
     Public Sub AppendNote(ByVal box As System.Windows.Forms.RichTextBox, ByVal note As String)
-        If box Is Nothing Then Exit Sub
         If box.TextLength > 0 AndAlso Not box.Text.EndsWith(vbLf) Then box.AppendText(vbCrLf)
         box.AppendText(note)
         box.SelectionStart = box.TextLength
