@@ -404,6 +404,21 @@ Partial Module ButtonFactory
             Highlight = False
         End Sub
 
+        ''' <summary>The top of the controls that follow.</summary>
+        Sub SetTop(top As Integer)
+            Position = top
+        End Sub
+
+        ''' <summary>The left of the controls that follow.</summary>
+        Sub SetLeft(left As Integer)
+            Adjustment = left
+        End Sub
+
+        ''' <summary>Back to the top of the level, for a new column beside the controls above.</summary>
+        Sub ReturnToTop()
+            Position = 0
+        End Sub
+
     End Structure
 
 End Module

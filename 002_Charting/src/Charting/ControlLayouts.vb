@@ -225,7 +225,7 @@ Module ControlLayouts
                 Call Buttons.EndGroup()
                 ' The MoveToY arguments in this block (230, 440, then 35) are literal numbers, not
                 ' computed from the controls above them.
-                Call Buttons.MoveToY(230)
+                Call Buttons.SetTop(230)
 
                 Buttons_Txt(77) = Buttons.BuildCheckBox(StringTable2.GetText(426899), 1, 108, 0, "", 0, 0)
                 ' Slot 28 receives the probability plot line, with 29 handed over. The next check
@@ -233,14 +233,14 @@ Module ControlLayouts
                 Buttons_Txt(28) = Buttons.FormatProbPlotLine(_ProbPlotSubType.ManyGroups, 29, Buttons_Txt, 0, 0)
 
                 Call Buttons.EndGroup()
-                Call Buttons.MoveToY(440)
+                Call Buttons.SetTop(440)
 
                 Buttons_Txt(78) = Buttons.BuildCheckBox(StringTable2.GetText(38951), 1, 108, 0, "", 0, 0)
                 ' Slot 35 receives the box plot line, with 36 handed over. The last histogram pair
                 ' uses 44 and 45, well above it.
                 Buttons_Txt(35) = Buttons.FormatButtonLine(_ButtonType.ButtonBoxPlot1_61, 36, Buttons_Txt, 0, 0, 0, 1, 1, 0, 0, 0)
 
-                Call Buttons.MoveToY(35)
+                Call Buttons.SetTop(35)
 
                 ' This sub-heading uses the same text entry as the check box in slot 102, earlier
                 ' in this Case.
@@ -370,7 +370,7 @@ Module ControlLayouts
                 ' repeats the pattern at 101/102 and 105/106.
                 Buttons_Txt(73) = Buttons.FormatProbPlotLine(_ProbPlotSubType.FromProcedure, 74, Buttons_Txt, 0, 0)
                 Call Buttons.EndGroup()
-                Call Buttons.MoveToY(328)
+                Call Buttons.SetTop(328)
 
                 Buttons_Txt(88) = Buttons.BuildCheckBox(StringTable2.GetText(550727), 1, 226, 0, "", 0, 0)
                 Buttons_Txt(101) = Buttons.FormatScatterPlotLine(_PlotSubType.ResidvsX, 102, Buttons_Txt, 0, 0, 1, 1)
@@ -600,7 +600,7 @@ Module ControlLayouts
                 ' whole column before calling SetColumnLeft for the next.
                 Call Buttons.StartColumns()
 
-                Call Buttons.SetColumnLeft(238)
+                Call Buttons.SetLeft(238)
 
                 Buttons_Txt(47) = Buttons.BuildListBox(_ButtonType.List_1, "Plot1Values", 5, 152, 1241, 0, 0, 0, "", 0, 0, 0)
                 Buttons_Txt(48) = Buttons.BuildListBox(_ButtonType.List_1, "Plot2Values", 5, 152, 1241, 0, 0, 0, "", 0, 0, 0)
@@ -609,7 +609,7 @@ Module ControlLayouts
                 Buttons_Txt(51) = Buttons.BuildListBox(_ButtonType.List_1, "Plot5Values", 0, 152, 1241, 0, 0, 0, "", 0, 0, 0)
 
                 Call Buttons.EndGroup()
-                Call Buttons.SetColumnLeft(408)
+                Call Buttons.SetLeft(408)
 
                 Buttons_Txt(52) = Buttons.BuildListBox(_ButtonType.List_1, "Plot1Labels", 5, 152, 1242, 0, 0, 0, "", 0, 0, 0)
                 Buttons_Txt(53) = Buttons.BuildListBox(_ButtonType.List_1, "Plot2Labels", 5, 152, 1242, 0, 0, 0, "", 0, 0, 0)
@@ -619,7 +619,7 @@ Module ControlLayouts
 
                 Call Buttons.EndColumns()
                 Buttons_Txt(90) = Buttons.FormatVertSpacer(15)
-                Call Buttons.SetColumnLeft(120)
+                Call Buttons.SetLeft(120)
 
                 ' Slots 57 and 58 use id 1243, while slot 59 uses 1244 and passes 0 where the
                 ' other two pass 5.
@@ -660,7 +660,7 @@ Module ControlLayouts
                 Call Buttons.EndGroup()
                 ' The right-hand column of combo boxes starts here, under the title in slot 116.
                 ' Its even slots pair with the odd slots on the left.
-                Call Buttons.SetColumnLeft(348)
+                Call Buttons.SetLeft(348)
 
                 Buttons_Txt(116) = Buttons.BuildLabelTitle(StringTable2.GetText(550320), 380, 0, 0, 0)
 
@@ -850,7 +850,7 @@ Module ControlLayouts
                 Buttons_Txt(155) = Buttons.FormatScatterPlotLine(_PlotSubType.ResidvsRow, 156, Buttons_Txt, 0, 0, 1, 1)
 
                 Call Buttons.EndGroup()
-                Call Buttons.MoveToY(328)
+                Call Buttons.SetTop(328)
 
                 Buttons_Txt(97) = Buttons.BuildCheckBox(StringTable2.GetText(552386), 1, 226, 0, "", 0, 0)
                 Buttons_Txt(159) = Buttons.FormatScatterPlotLine(_PlotSubType.ResidvsX, 160, Buttons_Txt, 0, 0, 1, 1)
@@ -1047,7 +1047,7 @@ Module ControlLayouts
                 Buttons_Txt(64) = Buttons.FormatProbPlotLine(_ProbPlotSubType.FromProcedure, 65, Buttons_Txt, 0, 0)
 
                 Call Buttons.EndGroup()
-                Call Buttons.MoveToY(328)
+                Call Buttons.SetTop(328)
 
                 Buttons_Txt(60) = Buttons.BuildCheckBox(StringTable2.GetText(553148), 1, 226, 0, "", 0, 0)
                 Buttons_Txt(68) = Buttons.FormatPlotLine(_PlotSubType.OneGroup, 69, Buttons_Txt, 0, 0, 0)
@@ -1147,7 +1147,7 @@ Module ControlLayouts
                 Buttons_Txt(26) = Buttons.FormatPlotLine(_PlotSubType.OneGroup, 27, Buttons_Txt, 0, 0, 0)
 
                 Call Buttons.EndGroup()
-                Call Buttons.MoveToY(328)
+                Call Buttons.SetTop(328)
 
                 Buttons_Txt(25) = Buttons.BuildCheckBox(StringTable2.GetText(553148), 1, 226, 0, "", 0, 0)
                 Buttons_Txt(18) = Buttons.FormatPlotLine(_PlotSubType.OneGroup, 21, Buttons_Txt, 0, 0, 0)
@@ -1215,7 +1215,7 @@ Module ControlLayouts
                 Buttons_Txt(24) = Buttons.BuildHeading(StringTable2.GetText(553757), 0, 0, 0)
 
                 ' Everything up to the next Push is built from this left edge.
-                Call Buttons.SetColumnLeft(180)
+                Call Buttons.SetLeft(180)
 
                 Buttons_Txt(33) = Buttons.BuildSingleVarBox(_ButtonType.TextBoxSingleVar_5, StringTable2.GetText(553788), StringTable2.GetText(539869), 167, 0, 0, 0, "", 0, 0, 0)
                 ' The only TextBoxSingleVar_13 box here. Its neighbours use TextBoxSingleVar_5.
@@ -1380,7 +1380,7 @@ Module ControlLayouts
                 Buttons_Txt(94) = Buttons.FormatProbPlotLine(_ProbPlotSubType.FromProcedure, 95, Buttons_Txt, 0, 0)
 
                 Call Buttons.EndGroup()
-                Call Buttons.MoveToY(328)
+                Call Buttons.SetTop(328)
 
                 Buttons_Txt(60) = Buttons.BuildCheckBox(StringTable2.GetText(553148), 1, 226, 0, "", 0, 0)
                 Buttons_Txt(68) = Buttons.FormatPlotLine(_PlotSubType.OneGroup, 69, Buttons_Txt, 0, 0, 0)

@@ -167,7 +167,7 @@ Module DialogLayouts3
 
                 layout.MarkTop()
                 layout.ReturnToTop()
-                layout.MoveToColumn(340)
+                layout.SetLeft(340)
 
                 items(361) = layout.BuildCheckBox(StringTable2.GetText(620266), 1, 226, 0, "", 0, 0)
                 items(362) = layout.BuildCheckBox(StringTable2.GetText(620313), 0, 226, 0, "", 0, 0)
@@ -324,7 +324,7 @@ Module DialogLayouts3
                 layout.ReturnToTop()
                 ' The right block starts at column 400, and its inner column starts at 520. Label
                 ' 24 also passes 400 as its own start.
-                layout.MoveToColumn(nStartTextBox4)
+                layout.SetLeft(nStartTextBox4)
 
                 items(24) = layout.BuildLabelTitle(StringTable2.GetText(622009), nStartTextBox4, 0, 0, 0)
                 items(36) = layout.FormatLineCommand(220, 0, 0, 0)
@@ -570,7 +570,7 @@ Module DialogLayouts3
                 ' start at 470 and keep width 160.
                 nStart = 350
                 nStartCovariate = 470
-                layout.MoveToColumn(nStart)
+                layout.SetLeft(nStart)
                 items(53) = layout.BuildLabelTitle(StringTable2.GetText(552103), 0, 0, 0, 0)
                 layout.BeginRow()
                 items(21) = layout.BuildLabelTitle(StringTable2.GetText(552124), nStartCovariate, 0, 0, 0)
@@ -620,7 +620,7 @@ Module DialogLayouts3
                 items(9) = layout.BuildCheckBox(StringTable2.GetText(623644), 1, 226, 0, "", 0, 0)
                 layout.MarkTop()
                 layout.ReturnToTop()
-                layout.MoveToColumn(320)
+                layout.SetLeft(320)
                 items(10) = layout.BuildCheckBox(StringTable2.GetText(623691), 0, 226, 0, "", 0, 0)
                 items(23) = layout.BuildCheckBox(StringTable2.GetText(550496), 0, 226, 0, "", 0, 0)
                 items(77) = layout.BuildCheckBox(StringTable2.GetText(623746), 1, 226, 0, "", 0, 0)
@@ -667,7 +667,7 @@ Module DialogLayouts3
                 ' The second column starts at 328. Cases 178, 179 and 180 use the same offset for
                 ' their plot columns.
                 layout.ReturnToTop()
-                layout.MoveToColumn(328)
+                layout.SetLeft(328)
                 items(62) = layout.BuildCheckBox(StringTable2.GetText(624060), 0, 226, 0, "", 0, 0)
                 items(26) = layout.BuildCheckBox(StringTable2.GetText(624125), 0, 226, 0, "", 0, 0)
 
@@ -768,7 +768,7 @@ Module DialogLayouts3
 
                 items(153) = layout.BuildForestPlotButtons(_ForestSubType.PropsRD, 154, items, 0)
                 layout.ReturnToTop()
-                layout.MoveToColumn(328)
+                layout.SetLeft(328)
                 items(44) = layout.BuildCheckBox(StringTable2.GetText(625397), 1, 226, 0, "", 0, 0)
                 items(75) = layout.BuildScatterPlotButtons(_PlotSubType.Radial, 76, items, 0, 0, 1, 1)
                 items(83) = layout.BuildCheckBox(StringTable2.GetText(625420), 1, 226, 0, "", 0, 0)
@@ -796,7 +796,7 @@ Module DialogLayouts3
                 items(118) = layout.BuildCheckBox(StringTable2.GetText(625825), 0, 1510, 0, "", 0, 0)
                 items(119) = layout.BuildCheckBox(StringTable2.GetText(625868), 0, 1510, 0, "", 0, 0)
                 layout.ReturnToTop()
-                layout.MoveToColumn(285)
+                layout.SetLeft(285)
                 items(120) = layout.BuildCheckBox(StringTable2.GetText(625911), 0, 1510, 0, "", 0, 0)
                 items(121) = layout.BuildCheckBox(StringTable2.GetText(625944), 0, 1510, 0, "", 0, 0)
                 items(122) = layout.BuildCheckBox(StringTable2.GetText(625975), 0, 1510, 0, "", 0, 0)
@@ -904,7 +904,7 @@ Module DialogLayouts3
 
                 items(173) = layout.BuildForestPlotButtons(_ForestSubType.PropsRD, 174, items, 0)
                 layout.ReturnToTop()
-                layout.MoveToColumn(328)
+                layout.SetLeft(328)
                 items(44) = layout.BuildCheckBox(StringTable2.GetText(625397), 1, 226, 0, "", 0, 0)
                 items(75) = layout.BuildScatterPlotButtons(_PlotSubType.Radial, 76, items, 0, 0, 1, 1)
                 items(83) = layout.BuildCheckBox(StringTable2.GetText(625420), 1, 226, 0, "", 0, 0)
@@ -928,7 +928,7 @@ Module DialogLayouts3
                 items(118) = layout.BuildCheckBox(StringTable2.GetText(625825), 0, 1510, 0, "", 0, 0)
                 items(119) = layout.BuildCheckBox(StringTable2.GetText(625868), 0, 1510, 0, "", 0, 0)
                 layout.ReturnToTop()
-                layout.MoveToColumn(285)
+                layout.SetLeft(285)
                 items(120) = layout.BuildCheckBox(StringTable2.GetText(625911), 0, 1510, 0, "", 0, 0)
                 items(121) = layout.BuildCheckBox(StringTable2.GetText(625944), 0, 1510, 0, "", 0, 0)
                 items(122) = layout.BuildCheckBox(StringTable2.GetText(625975), 0, 1510, 0, "", 0, 0)
@@ -1012,7 +1012,7 @@ Module DialogLayouts3
                 items(44) = layout.BuildCheckBox(StringTable2.GetText(625397), 1, 226, 0, "", 0, 0)
                 items(75) = layout.BuildScatterPlotButtons(_PlotSubType.Radial, 76, items, 0, 0, 1, 1)
                 layout.ReturnToTop()
-                layout.MoveToColumn(328)
+                layout.SetLeft(328)
                 items(83) = layout.BuildCheckBox(StringTable2.GetText(625420), 1, 226, 0, "", 0, 0)
                 items(64) = layout.BuildScatterPlotButtons(_PlotSubType.L_Abbe, 65, items, 0, 1, 1, 1)
 

@@ -202,7 +202,7 @@ Partial Module ScreenBuilder
                 ' in the same order.
                 oLayout.MarkColumnTop()
                 oLayout.NextColumn()
-                oLayout.SetColumnLeft(n4)
+                oLayout.SetLeft(n4)
 
                 asItems(56) = oLayout.BuildCheckBox(ResourceStrings.GetString(612594), 0, 162, 0, "", 0, 0)
                 asItems(57) = oLayout.BuildCheckBox(ResourceStrings.GetString(612669), 0, 162, 0, "", 0, 0)
@@ -228,7 +228,7 @@ Partial Module ScreenBuilder
 
                 oLayout.MarkColumnTop()
                 oLayout.NextColumn()
-                oLayout.SetColumnLeft(n4)
+                oLayout.SetLeft(n4)
 
                 asItems(70) = oLayout.BuildCheckBox(ResourceStrings.GetString(612594), 0, 174, 0, "", 0, 0)
                 asItems(71) = oLayout.BuildCheckBox(ResourceStrings.GetString(612669), 0, 174, 0, "", 0, 0)
@@ -274,7 +274,7 @@ Partial Module ScreenBuilder
                 oLayout.NextColumn()
                 ' The second label column is fixed at 300, not set from n4 like the check-box
                 ' grids.
-                oLayout.SetColumnLeft(300)
+                oLayout.SetLeft(300)
 
                 asItems(130) = oLayout.BuildLabelTitle(ResourceStrings.GetString(614280), 0, 0, 0, 0)
                 asItems(131) = oLayout.BuildLabelTitle(ResourceStrings.GetString(614297), 0, 0, 0, 0)
@@ -329,7 +329,7 @@ Partial Module ScreenBuilder
 
                 oLayout.MarkColumnTop()
                 oLayout.NextColumn()
-                oLayout.SetColumnLeft(n4)
+                oLayout.SetLeft(n4)
 
                 asItems(80) = oLayout.BuildCheckBox(ResourceStrings.GetString(612594), 0, 184, 0, "", 0, 0)
                 asItems(81) = oLayout.BuildCheckBox(ResourceStrings.GetString(612669), 0, 184, 0, "", 0, 0)
@@ -563,27 +563,27 @@ Partial Module ScreenBuilder
                 ' straight to NextColumn.
                 oLayout.MarkColumnTop()
                 oLayout.NextColumn()
-                oLayout.SetColumnLeft(n3 + n4)
+                oLayout.SetLeft(n3 + n4)
                 asItems(54) = oLayout.BuildCheckBox(ResourceStrings.GetString(339307), 1, 457, 0, "", 0, 0)
                 asItems(55) = oLayout.BuildCheckBox(ResourceStrings.GetString(11431), 0, 458, 0, "", 0, 0)
                 asItems(56) = oLayout.BuildCheckBox(ResourceStrings.GetString(615224), 1, 459, 0, "", 0, 0)
                 oLayout.NextColumn()
-                oLayout.SetColumnLeft(n3 + 2 * n4)
+                oLayout.SetLeft(n3 + 2 * n4)
                 asItems(126) = oLayout.BuildCheckBox(ResourceStrings.GetString(527351), 0, 460, 0, "", 0, 0)
                 asItems(58) = oLayout.BuildCheckBox(ResourceStrings.GetString(474007), 0, 461, 0, "", 0, 0)
                 asItems(59) = oLayout.BuildCheckBox(ResourceStrings.GetString(579034), 0, 463, 0, "", 0, 0)
                 oLayout.NextColumn()
-                oLayout.SetColumnLeft(n3 + 3 * n4)
+                oLayout.SetLeft(n3 + 3 * n4)
                 asItems(60) = oLayout.BuildCheckBox(ResourceStrings.GetString(81886), 1, 464, 0, "", 0, 0)
                 asItems(62) = oLayout.BuildCheckBox(ResourceStrings.GetString(81901), 1, 467, 0, "", 0, 0)
                 asItems(70) = oLayout.BuildCheckBox(ResourceStrings.GetString(179036), 0, 468, 0, "", 0, 0)
                 oLayout.NextColumn()
-                oLayout.SetColumnLeft(n3 + 4 * n4)
+                oLayout.SetLeft(n3 + 4 * n4)
                 asItems(73) = oLayout.BuildCheckBox(ResourceStrings.GetString(616508), 0, 469, 0, "", 0, 0)
                 asItems(76) = oLayout.BuildCheckBox(ResourceStrings.GetString(616531), 0, 470, 0, "", 0, 0)
                 asItems(71) = oLayout.BuildCheckBox(ResourceStrings.GetString(616554), 0, 475, 0, "", 0, 0)
                 oLayout.NextColumn()
-                oLayout.SetColumnLeft(n3 + 5 * n4)
+                oLayout.SetLeft(n3 + 5 * n4)
                 asItems(72) = oLayout.BuildCheckBox(ResourceStrings.GetString(616561), 0, 473, 0, "", 0, 0)
                 asItems(77) = oLayout.BuildCheckBox(ResourceStrings.GetString(616584), 0, 474, 0, "", 0, 0)
                 oLayout.EndColumns()

@@ -226,7 +226,7 @@ Module ScreenBuilder2
                 buttons(135) = layout.BuildCheckBox(StringTable2.GetText(634009), 0, 2716, layout.Position + 22, "", 0, 0)
                 layout.EndColumnGroup()
                 layout.StartNewColumn()
-                layout.SetColumnLeft(300)
+                layout.SetLeft(300)
                 buttons(88) = layout.BuildCheckBox(StringTable2.GetText(635113), 1, 2711, 0, "", 0, 0)
                 buttons(26) = layout.BuildCheckBox(StringTable2.GetText(635158), 1, 2712, 0, "", 0, 0)
                 buttons(136) = layout.BuildCheckBox(StringTable2.GetText(634225), 0, 2717, layout.Position + 22, "", 0, 0)
