@@ -303,7 +303,7 @@ Module SharedState
 #End Region
 
 #Region " Key Private PASS Variables"
-    Public PanelForms() As PASS_15.PanelFrm
+    Public PanelForms() As BRAVATRO.PanelFrm
     Public PanelValue As Double
     Public PanelIndex As Integer
     Public PanelCount As Integer
@@ -388,9 +388,9 @@ Module SharedState
 #End Region
 
 #Region "       Form OUTPUT"
-    Public OutputForms() As PASS_15.OutputFrm
-    Public MainOutputForm As PASS_15.OutputFrm
-    Public SecondaryOutputForm As PASS_15.OutputFrm
+    Public OutputForms() As BRAVATRO.OutputFrm
+    Public MainOutputForm As BRAVATRO.OutputFrm
+    Public SecondaryOutputForm As BRAVATRO.OutputFrm
     Public RecentFiles As Collections.Specialized.StringCollection
     Public RecentCount As Integer
     Public RecentIndex As Integer
