@@ -77,43 +77,6 @@ internal interface IVectorCollection:System.Collections.Generic.IEnumerable<Extr
     Extreme.Mathematics.Generic.Vector<A> GetVector<A>(int index);
 }
 
-/// <summary>
-/// Base class for an implementation's capabilities.
-/// </summary>
-public interface IImplementation: IParallelized {
-	/// <summary>
-	/// Gets the implementation's name.
-	/// </summary>
-	/// <value>A <see cref="System.String"/> value that identifies a specific implementation.</value>
-	/// <remarks>The combination of <see cref="ImplementedType"/>, <see cref="Platform"/> and
-	/// <see cref="Name"/> values must be unique.</remarks>
-	string Name { get; }
-	/// <summary>
-	/// Gets the <see cref="System.Reflection.ProcessorArchitecture"/> value this implementation
-	/// supports.
-	/// </summary>
-	/// <value>A <see cref="System.Reflection.ProcessorArchitecture"/> value.</value>
-	/// <remarks>The combination of <see cref="ImplementedType"/>, <see cref="Platform"/> and
-	/// <see cref="Name"/> values must be unique.</remarks>
-	System.Reflection.ProcessorArchitecture Platform { get; }
-
-	/// <summary>
-	/// Gets the type this instance is implementing.
-	/// </summary>
-	/// <value>A <see cref="System.Type"/> value.</value>
-	/// <remarks>The combination of <see cref="ImplementedType"/>, <see cref="Platform"/> and
-	/// <see cref="Name"/> values must be unique.</remarks>
-	System.Type ImplementedType { get; }
-}
-
-/// <summary>
-/// Represents the method that handles the Changed event of an <see cref="Implementation&lt;T&gt;"/>.
-/// </summary>
-public delegate void ImplementationEventHandler<
-    T>(object sender, ImplementationEventArgs<
-    T> e) where T :
-    IImplementation;
-
 internal enum NormType:int {
     One = 0,
     Infinity = 1,
@@ -122,10 +85,6 @@ internal enum NormType:int {
 
 internal interface IValueHolder<A> {
 	A Value { set; get; }
-}
-public interface IParallelized {
-	int MaxDegreeOfParallelism { set; get; }
-	bool HasSharedDegreeOfParallelism { get; }
 }
 internal interface IEvaluatorFactory<A> {
 	Evaluator<A> CreateEvaluator();
