@@ -184,7 +184,7 @@ namespace Extreme.Mathematics.SignalProcessing
             {
                 // Only the settable properties are guarded. Domain and lengths have no setters at
                 // all.
-                if (committed) Errors.ThrowInvalidOperation();
+                if (committed) ThrowHelper.ThrowInvalidOperation();
                 inPlace = value;
             }
         }
@@ -220,7 +220,7 @@ namespace Extreme.Mathematics.SignalProcessing
             }
             set
             {
-                if (Committed) Errors.ThrowInvalidOperation();
+                if (Committed) ThrowHelper.ThrowInvalidOperation();
                 wF = value;
             }
         }
@@ -242,7 +242,7 @@ namespace Extreme.Mathematics.SignalProcessing
             }
             set
             {
-                if (Committed) Errors.ThrowInvalidOperation();
+                if (Committed) ThrowHelper.ThrowInvalidOperation();
                 wB = value;
             }
         }

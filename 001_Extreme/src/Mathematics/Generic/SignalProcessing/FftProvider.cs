@@ -103,7 +103,7 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
             get { return myMaxParallelism; }
             // Every assigned value passes through the shared validator, so an invalid thread count
             // fails or is normalized at the setter rather than at transform time.
-            set { myMaxParallelism = ParallelHelpers.ValidateMaxDegreeOfParallelism(value); }
+            set { myMaxParallelism = Extreme.Mathematics.Optimization.ParallelUtility.ValidatedDegreeOfParallelism(value); }
         }
 
         /// <summary>
