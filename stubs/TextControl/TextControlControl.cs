@@ -33,7 +33,8 @@ namespace TXTextControl
         public ViewMode ViewMode { get; set; } = ViewMode.PageView;
         public bool AllowUndo { get; set; } = true;
         public bool EditMode { get; set; } = true;
-        public int ZoomFactor { get => (int)Math.Round(box.ZoomFactor * 100); set { if (value > 0) box.ZoomFactor = value / 100f; } }
+        /// <summary>Zoom in percent (kept within what the rich text box can show).</summary>
+        public int ZoomFactor { get => (int)Math.Round(box.ZoomFactor * 100); set { if (value > 0) box.ZoomFactor = Math.Max(1 / 64f + 0.001f, Math.Min(64f, value / 100f)); } }
 
         /// <summary>The caret position; the page of a position follows from lines per page.</summary>
         public InputPosition InputPosition
