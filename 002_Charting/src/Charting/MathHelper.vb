@@ -118,6 +118,7 @@ Namespace Charting
                 Return Val(text)
             End If
             If TypeOf value Is Boolean Then Return If(CBool(value), -1.0, 0.0)
+            If TypeOf value Is Date Then Return CDate(value).ToOADate()
             Return CDbl(value)
         End Function
 
