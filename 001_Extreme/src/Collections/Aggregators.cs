@@ -865,7 +865,7 @@ namespace Extreme.Collections
                         // requires a public parameterless constructor.
                         Type accumulatorType = typeof (DC.PB<>).MakeGenericType(
                             type);
-                        Type aggregatorType = typeof (DelegateAggregator<,,>).MakeGenericType(type, typeof (double),
+                        Type aggregatorType = typeof (DelegateAggregator2<,,>).MakeGenericType(type, typeof (double),
                                                                                accumulatorType);
                         aggregator = (IAggregator2<double>) Activator.CreateInstance(aggregatorType);
                         break;
@@ -1539,17 +1539,64 @@ namespace Extreme.Collections
             {
             }
 
+            public override bool TrySpecialize(Type type, out IAggregator aggregator)
+            {
+                switch (Type.GetTypeCode(type))
+                {
+                    case TypeCode.Double:
+                        aggregator = new MaxInternal();
+                        break;
+                    case TypeCode.Int32:
+                        if (_fMax1 == null)
+                            _fMax1 = Max;
+                        aggregator = new ReduceAggregator<int>(_fMax1);
+                        break;
+                    case TypeCode.Single:
+                        if (_fMax3 == null)
+                            _fMax3 = Max;
+                        aggregator = new ReduceAggregator<float>(_fMax3);
+                        break;
+                    default:
+                        // Other types keep a running maximum in a MaxAccumulator closed over the type.
+                        Type aggregatorType = typeof(DelegateAggregator<,,>).MakeGenericType(type, type,
+                            typeof(MaxAccumulator<>).MakeGenericType(type));
+                        aggregator = (IAggregator)Activator.CreateInstance(aggregatorType);
+                        break;
+                }
+                return true;
+            }
+
             #region Scalars
 
             private class MaxInternal : Aggregator<double, double>
             {
+                public override bool SupportsDirectAggregation
+                {
+                    get { return true; }
+                }
+
+                public override bool TryAggregate(Vector<double> values, out double result)
+                {
+                    // Missing values are skipped; with none left the result is NaN.
+                    result = double.NaN;
+                    bool found = false;
+                    for (int i = 0; i < values.Length; i++)
+                    {
+                        if (values.IsMissing(i))
+                            continue;
+                        result = found ? Elementary.Max(result, values[i]) : values[i];
+                        found = true;
+                    }
+                    return found;
+                }
+
                 #region Vectors
 
                 public override Vector<double> AggregateInto(Vector<double> values, int[] levels, Vector<double> result)
                 {
                     // Every subgroup starts as NaN, so a subgroup with no rows, or only missing
-                    // rows, reports NaN. Each row is then folded into its subgroup with
-                    // Elementary.Max.
+                    // rows, reports NaN. A subgroup's first row replaces the NaN, and the later rows are
+                    // folded in with Elementary.Max.
                     result.SetValue(double.NaN);
 
                     if (values.Attributes.CheckForMissingValues)
@@ -1561,7 +1608,7 @@ namespace Extreme.Collections
                             // Each level must be a valid index into result.
                             double value = values[i];
                             int subgroupIndex = levels[i];
-                            result[subgroupIndex] = Elementary.Max(result[subgroupIndex],
+                            result[subgroupIndex] = double.IsNaN(result[subgroupIndex]) ? value : Elementary.Max(result[subgroupIndex],
                                                                    value);
                         }
                     }
@@ -1571,7 +1618,7 @@ namespace Extreme.Collections
                         {
                             double value = values[i];
                             int subgroupIndex = levels[i];
-                            result[subgroupIndex] = Elementary.Max(result[subgroupIndex],
+                            result[subgroupIndex] = double.IsNaN(result[subgroupIndex]) ? value : Elementary.Max(result[subgroupIndex],
                                                                    value);
                         }
                     }
@@ -1747,6 +1794,18 @@ namespace Extreme.Collections
                     accumulator = default(MeanAccumulator);
                     return true;
                 }
+
+                public override bool TryAggregate(Vector<double> values, out double result)
+                {
+                    // Missing values are skipped; with none left there is no mean.
+                    var accumulator = default(MeanAccumulator);
+                    accumulator.Reset();
+                    for (int i = 0; i < values.Length; i++)
+                        if (!values.IsMissing(i))
+                            accumulator.Add(values[i]);
+                    result = accumulator.CurrentValue;
+                    return accumulator.HasValue;
+                }
             }
 
             private class SingleImpl : Aggregator<float, double>
@@ -1759,7 +1818,7 @@ namespace Extreme.Collections
                 {
                     // The sum is cast to double before dividing, so the mean is computed in double
                     // precision rather than in the element type.
-                    result = (double) values.Sum()/values.Count;
+                    result = (double) values.Sum()/values.Length;
                     return true;
                 }
             }
@@ -1944,10 +2003,57 @@ namespace Extreme.Collections
             {
             }
 
+            public override bool TrySpecialize(Type type, out IAggregator aggregator)
+            {
+                switch (Type.GetTypeCode(type))
+                {
+                    case TypeCode.Double:
+                        aggregator = new MinInternal();
+                        break;
+                    case TypeCode.Int32:
+                        if (_fMin1 == null)
+                            _fMin1 = Min;
+                        aggregator = new ReduceAggregator<int>(_fMin1);
+                        break;
+                    case TypeCode.Single:
+                        if (_fMin3 == null)
+                            _fMin3 = Min;
+                        aggregator = new ReduceAggregator<float>(_fMin3);
+                        break;
+                    default:
+                        // Other types keep a running minimum in a MinAccumulator closed over the type.
+                        Type aggregatorType = typeof(DelegateAggregator<,,>).MakeGenericType(type, type,
+                            typeof(MinAccumulator<>).MakeGenericType(type));
+                        aggregator = (IAggregator)Activator.CreateInstance(aggregatorType);
+                        break;
+                }
+                return true;
+            }
+
             #region Scalars
 
             private class MinInternal : Aggregator<double, double>
             {
+                public override bool SupportsDirectAggregation
+                {
+                    get { return true; }
+                }
+
+                public override bool TryAggregate(Vector<double> values, out double result)
+                {
+                    // Missing values are skipped; with none left the result is NaN.
+                    result = double.NaN;
+                    bool found = false;
+                    for (int i = 0; i < values.Length; i++)
+                    {
+                        if (values.IsMissing(i))
+                            continue;
+                        result = found ? Elementary.Min(result, values[i]) : values[i];
+                        found = true;
+                    }
+                    return found;
+                }
+
                 #region Vectors
 
                 public override Vector<double> AggregateInto(Vector<double> values, int[] levels, Vector<double> result)
@@ -1966,7 +2072,7 @@ namespace Extreme.Collections
                             double value = values[i];
                             int subgroupIndex = levels[i];
                             // Each level must be a valid index into result.
-                            result[subgroupIndex] = Elementary.Min(result[subgroupIndex],
+                            result[subgroupIndex] = double.IsNaN(result[subgroupIndex]) ? value : Elementary.Min(result[subgroupIndex],
                                                                    value);
                         }
                     }
@@ -1976,7 +2082,7 @@ namespace Extreme.Collections
                         {
                             double value = values[i];
                             int subgroupIndex = levels[i];
-                            result[subgroupIndex] = Elementary.Min(result[subgroupIndex],
+                            result[subgroupIndex] = double.IsNaN(result[subgroupIndex]) ? value : Elementary.Min(result[subgroupIndex],
                                                                    value);
                         }
                     }
@@ -2159,6 +2265,17 @@ namespace Extreme.Collections
                     _probability = probability;
                 }
 
+                public override bool TryAggregate(Vector<DateTime> values, out DateTime result)
+                {
+                    // An empty vector yields the DateTime missing value and false.
+                    if (values.Length == 0)
+                    {
+                        result = ElementType<DateTime>.MissingValue;
+                        return false;
+                    }
+                    result = GL.O((IList<DateTime>) values, _probability);
+                    return true;
+                }
             }
 
             #endregion
