@@ -110,7 +110,7 @@ namespace Extreme
         /// </returns>
         public override bool TryAggregate(Vector<A> values1, Vector<A> values2, Array1D<int> indexes, int length, out A result)
         {
-            result = this.isSeeded ? this.seed : values1.vx.BB;
+            result = this.isSeeded ? this.seed : values1.MissingValue;
 
             if (length == 0)
             {
@@ -202,7 +202,7 @@ namespace Extreme
         public override bool TryAggregate(Vector<A> values1, Vector<A> values2, int startIndex, int endIndex, out A result)
         {
             // The default is the function's default value.
-            result = this.isSeeded ? this.seed : values1.vx.BB;
+            result = this.isSeeded ? this.seed : values1.MissingValue;
 
             if (startIndex > endIndex)
             {

@@ -62,7 +62,7 @@ namespace Extreme
         /// </summary>
         public override bool TryAggregate(Vector<A> values, Array1D<int> indexes, int length, out A result)
         {
-            result = this.isSeeded ? this.seed : values.vx.BB;
+            result = this.isSeeded ? this.seed : values.MissingValue;
 
             if (length == 0)
             {
@@ -132,7 +132,7 @@ namespace Extreme
         /// </summary>
         public override bool TryAggregate(Vector<A> values, int startIndex, int endIndex, out A result)
         {
-            result = this.isSeeded ? this.seed : values.vx.BB;
+            result = this.isSeeded ? this.seed : values.MissingValue;
 
             if (startIndex > endIndex)
             {

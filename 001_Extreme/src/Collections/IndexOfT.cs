@@ -94,6 +94,19 @@ namespace Extreme.Collections
         }
 
         /// <summary>
+        /// Returns, for each of the keys, the position of the nearest key in the specified
+        /// direction, or -1 if there is none.
+        /// </summary>
+        public int[] LookupNearest(IEnumerable<T> keys, Direction direction)
+        {
+            ArgumentCheck.NotNull(keys, "keys");
+            var result = new List<int>();
+            foreach (var key in keys)
+                result.Add(LookupNearest(key, direction));
+            return result.ToArray();
+        }
+
+        /// <summary>
         /// Gets the key at the specified position.
         /// </summary>
         public T this[int index]
