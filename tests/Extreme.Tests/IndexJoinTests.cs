@@ -25,6 +25,15 @@ namespace Extreme.Tests
         }
 
         [Fact]
+        public void UnionAppendsNewKeysAndIntersectKeepsLeftOrder()
+        {
+            var left = Index.Create(new[] { "a", "b", "c" });
+            var right = Index.Create(new[] { "d", "c", "a" });
+            Assert.Equal(new[] { "a", "b", "c", "d" }, Index.Union(left, right));
+            Assert.Equal(new[] { "a", "c" }, Index.Intersect(left, right));
+        }
+
+        [Fact]
         public void WeeklyDateIndexFindsNearestDateEachWay()
         {
             var start = new DateTime(2020, 1, 6);
