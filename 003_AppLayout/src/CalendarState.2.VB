@@ -6,7 +6,7 @@ Partial Module CalendarState
                     .Dpi = CInt(Val(IniFile.ReadValue(IniFile.IniSections.Machine, ResourceStrings.Lookup(255336), ResourceStrings.Lookup(299331), ResourceStrings.Lookup(1976), 500)))
                     .FileName = IniFile.ReadValue(IniFile.IniSections.User, ResourceStrings.Lookup(299370), ResourceStrings.Lookup(299379), ResourceStrings.Lookup(1976), 500)
                     .Scale = IniFile.ParseValue(.FileName)
-                    .Visible = CInt(IniFile.ReadValue(IniFile.IniSections.Machine, ResourceStrings.Lookup(255336), ResourceStrings.Lookup(299418), ResourceStrings.Lookup(1976), 500)) = 1
+                    .Visible = IniFile.ReadValue(IniFile.IniSections.Machine, ResourceStrings.Lookup(255336), ResourceStrings.Lookup(299418), ResourceStrings.Lookup(1976), 500) = ResourceStrings.Lookup(20279)
                 End With
             Case 1
                 Dim reg_val As String = Trim(SharedState.Store.FileName)

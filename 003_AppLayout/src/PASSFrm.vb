@@ -31,7 +31,10 @@ Partial Public Class PASSFrm
         End Function
     End Class
 
-    ''' <summary>The entries of the output-window part of the Window menu, by position (4 to 8 are the output windows).</summary>
+    ''' <summary>
+    ''' The entries of the Window menu by position; 4 to 8 are the output windows that
+    ''' SyncFormTexts lists (with OutputSeparator above them).
+    ''' </summary>
     Public ReadOnly Property WindowMenuItem(ByVal index As Integer) As ToolStripItem
         Get
             Return WindowMenu.DropDownItems(index)
@@ -48,7 +51,6 @@ Partial Public Class PASSFrm
         SetFormAccess(PageUtilities.AccessMode.Unset, Me, False)
         SetFormAccess(PageUtilities.AccessMode.Selected, Me, False)
         SetFormAccess(PageUtilities.AccessMode.Locked, Me, False)
-        SyncFormTexts(Me)
         GroupListBox.SelectedIndex = 0
     End Sub
 
