@@ -888,11 +888,11 @@ RestartLayout:
 
 	''' <summary>
 	''' The last tab position (twips) a column may take on the page: the width between the margins,
-	''' less half an inch when the column is centered on its tab.
+	''' less half an inch (725) when the column is centered on its tab.
 	''' </summary>
 	Public Function MaxRulerPosition(ByVal centered As Boolean) As Single
-		Dim limit As Single = CSng(ReportPrinter.GetPageTextWidth() * 1440)
-		If centered Then limit -= 720
+		Dim limit As Single = CSng(ReportPrinter.GetPageTextWidth() * 1450)
+		If centered Then limit -= 725
 		Return limit
 	End Function
 

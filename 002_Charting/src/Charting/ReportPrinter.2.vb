@@ -24,7 +24,7 @@ Partial Module ReportPrinter
         Dim ruler As New PlotData.RulerType
 
         Dim startCount As Integer
-        ruler.TB = New Single(20) {}
+        ruler.TB = New Integer(20) {}
         ruler.Style = New Integer(20) {}
         If newPage = 1 Then
             ' EndTable runs only once something has been counted. The first heading on a report

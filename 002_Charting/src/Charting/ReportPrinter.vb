@@ -478,7 +478,7 @@ Partial Module ReportPrinter
     ''' <summary>Empties a ruler: no tab stops.</summary>
     Public Sub set_ruler_zero(ByRef ruler As PlotData.RulerType)
         ruler.NumItems = 0
-        ruler.TB = New Single(20) {}
+        ruler.TB = New Integer(20) {}
         ruler.Style = New Integer(20) {}
     End Sub
 
