@@ -625,5 +625,31 @@ Partial Module ReportPrinter
             End If
         End If
 	End Sub
+
+    ''' <summary>True for a picture file read as an Image (bitmaps); False for a metafile.</summary>
+    Public Function SupportedMediaFileFormat(ByVal fileName As String) As Boolean
+        Using img As System.Drawing.Image = System.Drawing.Image.FromFile(fileName)
+            Return Not (img.RawFormat.Equals(System.Drawing.Imaging.ImageFormat.Wmf) OrElse img.RawFormat.Equals(System.Drawing.Imaging.ImageFormat.Emf))
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Puts the picture into the report at the input position (position -1) or at the given text
+    ''' position, drawn at height by width points (ScalePictureToPage has applied the ratio).
+    ''' </summary>
+    Public Sub ImportPictureToTextControl(ByVal fileName As String, ByVal position As Integer, ByVal ratio As Double, ByVal height As Double, ByVal width As Double)
+        With ReportSettings.EditorHost.textControl1
+            If position >= 0 Then .InputPosition = New TXTextControl.InputPosition(position)
+            Using img As System.Drawing.Image = System.Drawing.Image.FromFile(fileName)
+                Dim scale As Double = AppHelpers.ConvertPixelToPoint(1)
+                Using bmp As New System.Drawing.Bitmap(img, Math.Max(1, CInt(width / scale)), Math.Max(1, CInt(height / scale)))
+                    Dim saved As IDataObject = Clipboard.GetDataObject()
+                    Clipboard.SetImage(bmp)
+                    .Paste()
+                    If saved IsNot Nothing Then Clipboard.SetDataObject(saved)
+                End Using
+            End Using
+        End With
+    End Sub
 End Module
 End Namespace
