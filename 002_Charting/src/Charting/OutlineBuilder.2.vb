@@ -28,5 +28,14 @@ Partial Module OutlineBuilder
         result = Replace(result, StringTable2.GetText(271946), StringTable2.GetText(413318))
         Return result
     End Function
+
+    ''' <summary>A list of procedure topics: the procedure ids joined by the list separator.</summary>
+    Friend Function TopicList(ByVal ids() As Integer) As String
+        Dim result As String = ""
+        For i As Integer = 0 To ids.Length - 1
+            result &= CStr(ids(i)) & If(i < ids.Length - 1, ResourceStrings.GetString(37146), "")
+        Next
+        Return result
+    End Function
 End Module
 End Namespace
