@@ -312,18 +312,6 @@ Partial Module ReportPrinter
         ReDim Preserve _sectionNames(i)
     End Sub
 
-    ''' <summary>The view the report pages are laid out for.</summary>
-    Public Enum ViewKind
-        Normal = 0
-        Draft = 1
-        PageLayout = 2
-    End Enum
-
-    Public Enum Orientation2
-        Portrait = 0
-        Landscape = 1
-    End Enum
-
     ''' <summary>Who and what the report is for: written at the head of a new page.</summary>
     Public Structure TitleInfoType
         Public Kind As MessageKinds.MessageKind
@@ -473,13 +461,6 @@ Partial Module ReportPrinter
         ReDim Preserve sections(count)
         sections(count).SectionId = sectionIndex
         LayoutSettings.SectionCount += 1
-    End Sub
-
-    ''' <summary>Empties a ruler: no tab stops.</summary>
-    Public Sub set_ruler_zero(ByRef ruler As PlotData.RulerType)
-        ruler.NumItems = 0
-        ruler.TB = New Integer(20) {}
-        ruler.Style = New Integer(20) {}
     End Sub
 
     ''' <summary>The width of a text in the report's default font, in pixels.</summary>
