@@ -265,5 +265,25 @@ Partial Module ButtonFactory
         End Sub
 
     End Structure
+
+    ''' <summary>What TryFormatValue does with a value once its kind is known.</summary>
+    Private Enum ParseStep
+        Unknown
+        Plain
+        TextValue
+        ObjectValue
+        ArrayValue
+        Finished
+    End Enum
+
+    ''' <summary>
+    ''' Reads the two numbers of a record's place field (top, then left, as the builders write
+    ''' it); a missing number gives 0.
+    ''' </summary>
+    Public Sub OptionPairTV2(ByVal text As String, ByRef first As Integer, ByRef second As Integer)
+        Dim numbers = System.Text.RegularExpressions.Regex.Matches(If(text, ""), "-?\d+")
+        first = If(numbers.Count > 0, CInt(numbers(0).Value), 0)
+        second = If(numbers.Count > 1, CInt(numbers(1).Value), 0)
+    End Sub
 End Module
 End Namespace

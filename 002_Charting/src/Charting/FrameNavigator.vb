@@ -869,5 +869,13 @@ LZ:
    Private Sub HourglassOff()
       Cursor.Current = Cursors.Default
    End Sub
+
+   ''' <summary>
+   ''' Reads the row field of a record: its row and group numbers, the first two numbers the
+   ''' field holds (a missing one gives 0).
+   ''' </summary>
+   Public Sub Strip_RowWords(ByVal text As String, ByRef row As Integer, ByRef group As Integer)
+      ButtonFactory.OptionPairTV2(text, row, group)
+   End Sub
 End Module
 End Namespace
