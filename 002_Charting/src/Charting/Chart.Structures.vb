@@ -385,6 +385,79 @@ Partial Module ChartStructures
         End Sub
 
         ''' <summary>
+        ''' Writes Version, Active, AddToStart and AddToEnd in the order Deserialize reads them.
+        ''' Object2Char and assignOutputString give the same string.
+        ''' </summary>
+        Friend Function Serialize() As String
+            Dim Sep As String = ListSeparator
+            Return Version.ToString & Sep & Active.ToString & Sep & AddToStart.ToString & Sep & AddToEnd.ToString
+        End Function
+
+        Friend Function Object2Char() As String
+            Return Serialize()
+        End Function
+
+        Friend Function assignOutputString() As String
+            Return Serialize()
+        End Function
+
+        ''' <summary>
+        ''' Version 0 with nothing added at either end; a is the Active flag. Init, Reset, Defaults,
+        ''' SetDefaults, DefineAddEnds, Make, BasedOn, SetValues, DefaultScatterRange and the two Erase
+        ''' names are the same setting.
+        ''' </summary>
+        Friend Sub Initialize(ByVal a As Integer)
+            Version = 0
+            Active = a
+            AddToStart = _False
+            AddToEnd = _False
+        End Sub
+
+        Friend Sub Init(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        Friend Sub Reset(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        Friend Sub Defaults(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        Friend Sub SetDefaults(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        Friend Sub DefineAddEnds(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        Friend Sub Make(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        Friend Sub BasedOn(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        Friend Sub SetValues(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        Friend Sub DefaultScatterRange(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        Friend Sub Erase_LineAddEndsType(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        Friend Sub Erase_FrameAddEndsType(ByVal a As Integer)
+            Initialize(a)
+        End Sub
+
+        ''' <summary>
         ''' Returns a boxed copy that callers cast back to LineAddEndsType. Structure fields go through their own
         ''' Clone and arrays are copied, so the copy shares nothing with the original.
         ''' </summary>
@@ -461,6 +534,30 @@ Partial Module ChartStructures
             Me.Style.Pattern.Dash1 = 2
             Me.Style.Width = MathHelper.ScaleValue(Width, 1)
         End Sub
+        ''' <summary>
+        ''' ConfigureArrows with the line drawn in one solid color instead of a given fill.
+        ''' </summary>
+        Friend Sub ConfigureArrows(ByVal BeginArrow As Integer, ByVal EndArrow As Integer, ByVal PatternChoice As Integer, ByVal Width As Integer, ByVal LineColor As System.Drawing.Color)
+            Dim LineFill As FillStructure
+            LineFill.Initialize(LineColor)
+            ConfigureArrows(BeginArrow, EndArrow, PatternChoice, Width, LineFill)
+        End Sub
+
+        ''' <summary>
+        ''' The five-value setting the line groups use for their first line: the two arrow types,
+        ''' the pattern, the width and a solid color, as ConfigureArrows sets them.
+        ''' InitializeFromSource sets the same fields through ConfigureArrowsWithFill.
+        ''' </summary>
+        Friend Sub Initialize(ByVal eType As Integer, ByVal eDArray As Integer, ByVal eLinearPattern As Integer, ByVal Thickness As Integer, ByVal color As System.Drawing.Color)
+            ConfigureArrows(eType, eDArray, eLinearPattern, Thickness, color)
+        End Sub
+
+        Friend Sub InitializeFromSource(ByVal eType As Integer, ByVal eDArray As Integer, ByVal eLinearPattern As Integer, ByVal Thickness As Integer, ByVal color As System.Drawing.Color)
+            Dim LineFill As FillStructure
+            LineFill.Initialize(color)
+            ConfigureArrowsWithFill(eType, eDArray, eLinearPattern, Thickness, LineFill)
+        End Sub
+
         Friend Sub Deserialize(Source As String)
             Dim Fields As String()
             Dim FieldIndex As Integer

@@ -94,7 +94,7 @@ Partial Module ReportPrinter
                     Next
                     Commit(report)
                 End If
-                AddTitleEntry(True, report.PageTitle.Title, 0, report)
+                AddTitleEntry(True, 0, report.PageTitle.Title, report)
             Else
                 If Len(HeaderLines) > 0 Then
                     count = LineParser.GetColumnCount(HeaderLines, "/", parts)
@@ -104,7 +104,7 @@ Partial Module ReportPrinter
                     Next
                     Commit(report)
                 End If
-                AddTitleEntry(False, report.PageTitle.Title, 0, report)
+                AddTitleEntry(False, 0, report.PageTitle.Title, report)
             End If
             SetPosition(report, 0, 0)
             report.Size = 10
@@ -207,7 +207,7 @@ Partial Module ReportPrinter
         SetTabStops(ruler, 7, (12 / 24), 3.5, 4.5, 5, 6, 7, 7.9, 0, 1, 1, 1, 1, 1, 1)
         ApplyTabsToSelection(report.TitleRuler, report)
         SetPosition(report, 1, 1)
-        AddTitleEntry(True, report.PageTitle.Title, 0, report)
+        AddTitleEntry(True, 0, report.PageTitle.Title, report)
         SetPosition(report, 0, 0)
         ApplyTabsToSelection(ruler, report)
         ' DateTime.Now is appended using the current culture's default format.
