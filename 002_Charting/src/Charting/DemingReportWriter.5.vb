@@ -10,7 +10,7 @@ Namespace Charting
             ReportSettings.LayoutSettings.ReportStyle = 12
             Document.TitleRuler = _rulers(1)
             ReportPrinter.PrintReport(Document)
-            Call ReportPrinter.FormatHeading(Document, 1, 1)
+            Call ReportPrinter.SetPosition(Document, 1, 1)
             ReportPrinter.ApplyTabsToSelection(_rulers(4), Document)
             Document.FirstSectionTitle = 1
 
@@ -27,7 +27,7 @@ Namespace Charting
             ReportPrinter.WriteTitledLine(TextLine, 0, Document)
 
             ReportPrinter.ApplyTabsToSelection(_rulers(4), Document)
-            Call ReportPrinter.FormatHeading(Document, 1, 0)
+            Call ReportPrinter.SetPosition(Document, 1, 0)
 
             ReportPrinter.WriteRecord(StringTable2.GetText(529827), 0, StringTable2.GetText(803010), 0, StringTable2.GetText(652417), 0, StringTable2.GetText(118599), 0, StringTable2.GetText(403633), 0, StringTable2.GetText(505257), 0, StringTable2.GetText(803010), 0, Document)
             ReportPrinter.WriteRecord(StringTable2.GetText(529827), 0, StringTable2.GetText(710065), 0, StringTable2.GetText(804287), 0, StringTable2.GetText(118599), 0, StringTable2.GetText(403633), 0, StringTable2.GetText(803040), 0, StringTable2.GetText(710204), 0, Document)
@@ -35,7 +35,7 @@ Namespace Charting
             ' formatting rather than _numberFormat.
             ReportPrinter.WriteRecord(StringTable2.GetText(256984), 0, StringTable2.GetText(887232), 0, StringTable2.GetText(804306), 0, StringTable2.GetText(527415), 0, StringTable2.GetText(887251), 0, StringTable2.GetText(527484), 0, StringTable2.GetText(813061) & CStr(_regression.Alpha_Test) & StringTable2.GetText(269294), 0, Document)
 
-            Call ReportPrinter.FormatHeading(Document, 0, 0)
+            Call ReportPrinter.SetPosition(Document, 0, 0)
             ' The first block reads element 1 of Beta, BetaSE, TStat and PValue; the second block
             ' reads element 2.
             With _regression.Group(Group)
@@ -91,7 +91,7 @@ Namespace Charting
             ReportSettings.LayoutSettings.ReportStyle = 3
             Document.TitleRuler = _rulers(1)
             ReportPrinter.PrintReport(Document)
-            Call ReportPrinter.FormatHeading(Document, 1, 1)
+            Call ReportPrinter.SetPosition(Document, 1, 1)
             ReportPrinter.ApplyTabsToSelection(_rulers(2), Document)
             Document.FirstSectionTitle = 1
 
@@ -105,7 +105,7 @@ Namespace Charting
 
             ReportPrinter.WriteTitledLine(TextLine, 0, Document)
 
-            Call ReportPrinter.FormatHeading(Document, 0, 0)
+            Call ReportPrinter.SetPosition(Document, 0, 0)
 
             Call ReportPrinter.Head_Section(Document)
 
