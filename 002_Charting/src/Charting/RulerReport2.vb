@@ -161,7 +161,7 @@ Module RulerReport2
         End If
         ReportPrinter.SetPosition(he, 1, 1)
         ReportPrinter.Commit(he)
-        ReportPrinter.WriteLabel(headerLines(0), 0, he)
+        ReportPrinter.WriteTitle(headerLines(0), 0, he)
         ReportPrinter.SetPosition(he, 0, 0)
         For index = 1 To lineCount
             If Len(Trim$(headerLines(index))) > 0 Then
@@ -220,7 +220,7 @@ Module RulerReport2
                 ' An empty title skips both the commit and the label.
                 If Len(title) > 0 Then
                     ReportPrinter.Commit(he)
-                    ReportPrinter.WriteLabel(title, 0, he)
+                    ReportPrinter.WriteTitle(title, 0, he)
                 End If
                 ReportPrinter.SetPosition(he, 0, 0)
                 titleWritten = 1
