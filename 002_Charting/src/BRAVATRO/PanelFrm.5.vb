@@ -34,7 +34,7 @@ Partial Public NotInheritable Class PanelFrm
                     ' of CurrentRule and SavedColor, which are cleared to 0 and Nothing right
                     ' after. RuleRows must hold an entry at CurrentRule or the index fails.
                     ' EmptyColor is never assigned, so both of those arguments are Color.Empty.
-                    RuleRunner.Run(StateHolder.RuleRows(StateHolder.CurrentRule).RowIndex, StateHolder.SavedColor, EmptyColor, StateHolder.HighlightColor, EmptyColor, Records, Me)
+                    RuleRunner.ColorSelected(StateHolder.RuleRows(StateHolder.CurrentRule).RowIndex, StateHolder.SavedColor, EmptyColor, StateHolder.HighlightColor, EmptyColor, Records, Me)
                 End If
 
                 ' The rule position and saved colour are reset here, so the next run begins at row

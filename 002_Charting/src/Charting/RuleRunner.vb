@@ -564,5 +564,35 @@ Partial Module RuleRunner
 
     End Sub
 
+    ''' <summary>
+    ''' Colors the control of variable index: foreColor and backColor, or the given defaults where
+    ''' a color is empty. The control is found by ItemType as FocusControl finds it; types
+    ''' without a control are left alone.
+    ''' </summary>
+    Public Sub ColorSelected(ByVal index As Integer, ByVal foreColor As System.Drawing.Color, ByVal defaultFore As System.Drawing.Color, ByVal backColor As System.Drawing.Color, ByVal defaultBack As System.Drawing.Color, ByRef records() As PlotData.VariableInfo, ByRef panel As BRAVATRO.PanelFrm)
+        Dim target As System.Windows.Forms.Control = Nothing
+        With panel
+            Select Case records(index).ItemType
+                Case 0, 30, 99, 3, 32, 33, 5, 13, 31, 7, 8, 9, 10, 11, 12
+                    target = .Textbox1(index)
+                Case 102
+                    target = .CheckedListbox1(index)
+                Case 1, 42, 100, 4, 43, 44, 45
+                    target = .Combobox1(index)
+                Case 2, 29, 14, 21
+                    target = .Checkbox1(index)
+                Case 25
+                    target = .RadioButton1(index)
+                Case 101
+                    target = .Spreadsheet(index)
+                Case 15, 16, 18, 19, 20, 23
+                    target = .Picturebox1(index)
+            End Select
+        End With
+        If target Is Nothing Then Exit Sub
+        target.ForeColor = If(foreColor.IsEmpty, defaultFore, foreColor)
+        target.BackColor = If(backColor.IsEmpty, defaultBack, backColor)
+    End Sub
+
 End Module
 End Namespace
