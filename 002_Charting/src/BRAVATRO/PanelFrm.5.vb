@@ -54,9 +54,9 @@ Partial Public NotInheritable Class PanelFrm
 
                 ' Both forms are marked as running before ConfigureOutputForm is called, so that
                 ' call already sees a run in progress.
-                ReportSettings.OutputForm.ProcNotRunning = False
-                ReportSettings.ReportForm.ProcNotRunning = False
-                ReportPrinter.ConfigureOutputForm(ReportSettings.OutputForm)
+                ReportSettings.EditorHost.ProcNotRunning = False
+                ReportPrinter.ProcedureForm.ProcNotRunning = False
+                ReportPrinter.ConfigureOutputForm(ReportSettings.EditorHost)
 
                 ' StopFlag is raised before the first DoEvents because DoEvents can dispatch a
                 ' queued click that calls RunProcedure again. That nested call finds StopFlag set,
