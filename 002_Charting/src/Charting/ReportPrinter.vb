@@ -486,15 +486,4 @@ Partial Module ReportPrinter
 
 End Module
 
-Partial Module ReportSettings
-    Partial Class SelectionCacheType
-        ' AppendMode 1 appends each run to the output; ClearState 1 clears it once, then 2.
-        Public AppendMode As Integer
-        Public ClearState As Integer
-        ' The title count and heading of the selection's own report at a Level above 0.
-        Public Level As Integer
-        Public TitleCount As Integer
-        Public Heading As String
-    End Class
-End Module
 End Namespace
