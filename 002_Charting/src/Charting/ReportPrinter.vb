@@ -312,18 +312,6 @@ Partial Module ReportPrinter
         ReDim Preserve _sectionNames(i)
     End Sub
 
-    ''' <summary>The view the report pages are laid out for.</summary>
-    Public Enum ViewKind
-        Normal = 0
-        Draft = 1
-        PageLayout = 2
-    End Enum
-
-    Public Enum Orientation2
-        Portrait = 0
-        Landscape = 1
-    End Enum
-
     ''' <summary>Who and what the report is for: written at the head of a new page.</summary>
     Public Structure TitleInfoType
         Public Kind As MessageKinds.MessageKind
@@ -475,13 +463,6 @@ Partial Module ReportPrinter
         LayoutSettings.SectionCount += 1
     End Sub
 
-    ''' <summary>Empties a ruler: no tab stops.</summary>
-    Public Sub set_ruler_zero(ByRef ruler As PlotData.RulerType)
-        ruler.NumItems = 0
-        ruler.TB = New Single(20) {}
-        ruler.Style = New Integer(20) {}
-    End Sub
-
     ''' <summary>The width of a text in the report's default font, in pixels.</summary>
     Public Function TextWidth(ByVal text As String) As Integer
         Using font As New System.Drawing.Font(Tolerances.DefaultFont.Font.FontName, Tolerances.DefaultFont.Font.Size)
@@ -505,15 +486,4 @@ Partial Module ReportPrinter
 
 End Module
 
-Partial Module ReportSettings
-    Partial Class SelectionCacheType
-        ' AppendMode 1 appends each run to the output; ClearState 1 clears it once, then 2.
-        Public AppendMode As Integer
-        Public ClearState As Integer
-        ' The title count and heading of the selection's own report at a Level above 0.
-        Public Level As Integer
-        Public TitleCount As Integer
-        Public Heading As String
-    End Class
-End Module
 End Namespace
