@@ -42,7 +42,7 @@ namespace FarPoint.Win.Spread
     }
 
     /// <summary>The grid control.</summary>
-    public class FpSpread : Control, ISupportInitialize
+    public partial class FpSpread : Control, ISupportInitialize
     {
         internal int TopRow, LeftColumn;
         int activeSheetIndex;
@@ -71,7 +71,7 @@ namespace FarPoint.Win.Spread
             set { int i = Sheets.IndexOf(value); if (i < 0 && value != null) { Sheets.Add(value); i = Sheets.Count - 1; } if (i >= 0) ActiveSheetIndex = i; }
         }
         int ActiveSheetIndex { get => activeSheetIndex; set { activeSheetIndex = value; TopRow = LeftColumn = 0; Invalidate(); } }
-        public UndoManager UndoManager { get; }
+        public UndoManager UndoManager { get; set; }
         public bool AllowUndo { get; set; } = true;
         public bool AllowUserZoom { get; set; } = true;
         public bool AllowDragDrop { get; set; }
@@ -478,6 +478,7 @@ namespace FarPoint.Win.Spread
             if (ct is CellType.ComboBoxCellType combo) { ShowCombo(s, combo, rc); return; }
             editor.Bounds = rc; editor.Text = first ?? cell.Text; editor.Visible = true; editor.Focus();
             editor.SelectionStart = editor.Text.Length;
+            OnEditModeOn();
         }
         /// <summary>A drop-down list over a combo-box cell; picking an item stores it and raises ComboSelChange.</summary>
         void ShowCombo(SheetView s, CellType.ComboBoxCellType type, Rectangle rc)
@@ -506,6 +507,7 @@ namespace FarPoint.Win.Spread
                 var action = new CellEditUndoAction(s, s.ActiveRowIndex, s.ActiveColumnIndex, editor.Text);
                 if (AllowUndo) UndoManager.PerformUndoAction(action); else action.PerformUndoAction(view);
             }
+            OnEditModeOff();
             Focus();
         }
         void EditorKeyDown(object sender, KeyEventArgs e)

@@ -195,8 +195,8 @@ Partial Public NotInheritable Class GridForm
 
         Select Case Id
             Case 0
-                ' The command goes ahead only when DataViewCreateCheck returns 0.
-                If (DataViewCreateCheck() = 0) Then
+                ' The command goes ahead only when SaveMaybe returns 0.
+                If (SaveMaybe() = 0) Then
                     ResetFileInfo()
                     ResetWorkbook()
                     tabCtrl.Focus()
@@ -210,7 +210,7 @@ Partial Public NotInheritable Class GridForm
                     mode = ImportSettings.LoadMode.Open
                 End If
 
-                If (DataViewCreateCheck() = 0) Then
+                If (SaveMaybe() = 0) Then
                     System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
                     fileName = ReportSettings.ReportLayout.Name(0)
@@ -224,7 +224,7 @@ Partial Public NotInheritable Class GridForm
                     System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
                 End If
             Case 3 To 10, 22 To 41
-                If (DataViewCreateCheck() = 0) Then
+                If (SaveMaybe() = 0) Then
                     System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
                     ReDim Command1(0)
 
@@ -260,33 +260,33 @@ Partial Public NotInheritable Class GridForm
                     End If
                 End If
             Case 11
-                iRet = PrintCurrentSheet()
+                iRet = SaveCurrentFile()
 
                 ' Sheet printing is recorded only when the workbook is not locked.
                 If (Not _isLocked) Then
                     MacroRecorder.RecordCommand(5006)
                 End If
             Case 12
-                iRet = DoPrintStuff(ImportSettings.DataSection.Standard)
+                iRet = SaveFileAs(ImportSettings.DataSection.Standard)
                 ' Ids 12 and 13 record the same command, 5007; Ids 14 and 15 both record 5005.
                 ' Recording needs the file to be neither untitled nor locked.
                 If (Not _isUntitled And Not _isLocked) Then
                     MacroRecorder.RecordCommand(5007)
                 End If
             Case 13
-                iRet = DoPrintStuff(ImportSettings.DataSection.Menu)
+                iRet = SaveFileAs(ImportSettings.DataSection.Menu)
                 If (Not _isUntitled And Not _isLocked) Then
                     MacroRecorder.RecordCommand(5007)
                 End If
                 ' Only the Menu and SubsetExport sections clear MENU_PARAM_FLAG after printing.
                 ReportSettings.SheetState.MENU_PARAM_FLAG = False
             Case 14
-                iRet = DoPrintStuff(ImportSettings.DataSection.Subset)
+                iRet = SaveFileAs(ImportSettings.DataSection.Subset)
                 If (Not _isUntitled And Not _isLocked) Then
                     MacroRecorder.RecordCommand(5005)
                 End If
             Case 15
-                iRet = DoPrintStuff(ImportSettings.DataSection.SubsetExport)
+                iRet = SaveFileAs(ImportSettings.DataSection.SubsetExport)
                 If (Not _isUntitled And Not _isLocked) Then
                     MacroRecorder.RecordCommand(5005)
                 End If
@@ -308,7 +308,7 @@ Partial Public NotInheritable Class GridForm
                 IsRefreshing = False
                 ExitHelpers.SaveFileOrPrompt()
             Case 21
-                If (DataViewCreateCheck() = 0) Then
+                If (SaveMaybe() = 0) Then
                     Dim DataForm As New ExampleLoadFrm
 
                     If (DataForm.ShowDialog() = System.Windows.Forms.DialogResult.OK) Then

@@ -147,5 +147,158 @@ Partial Public NotInheritable Class GridForm
 
 		Me.ResumeLayout()
 	End Sub
+
+	' ---- edit commands while a cell's editor is open: they act on the editor's text
+	Private Sub CutCells(ByVal Spread As FarPoint.Win.Spread.FpSpread)
+		CType(Spread.EditingControl, System.Windows.Forms.TextBoxBase).Cut()
+	End Sub
+
+	Private Sub CopyCells(ByVal Spread As FarPoint.Win.Spread.FpSpread)
+		CType(Spread.EditingControl, System.Windows.Forms.TextBoxBase).Copy()
+	End Sub
+
+	Private Sub PasteCells(ByVal Spread As FarPoint.Win.Spread.FpSpread)
+		CType(Spread.EditingControl, System.Windows.Forms.TextBoxBase).Paste()
+	End Sub
+
+	Private Sub UndoCells(ByVal Spread As FarPoint.Win.Spread.FpSpread)
+		CType(Spread.EditingControl, System.Windows.Forms.TextBoxBase).Undo()
+	End Sub
+
+	' ---- View menu: zoom in ten-percent steps through the zoom box, as the zoom buttons do
+	Private Sub ZoomIn()
+		ZoomComboBox.Text = CStr(CInt(10 * Math.Floor(FpSpread1.ZoomFactor * 10) + 10))
+		ApplyZoomFromText()
+	End Sub
+
+	Private Sub ZoomOut()
+		ZoomComboBox.Text = CStr(CInt(10 * Math.Ceiling(FpSpread1.ZoomFactor * 10) - 10))
+		ApplyZoomFromText()
+	End Sub
+
+	Private Sub ResetZoom()
+		ZoomComboBox.Text = CStr(100)
+		ApplyZoomFromText()
+	End Sub
+
+	' Column widths fit their contents (type 1 of ResizeRowsColsAuto, recorded).
+	Private Sub FitColumns()
+		ResizeRowsColsAuto(1, True)
+	End Sub
+
+	' Row heights fit their contents, as the row step of ResizeRowsColsAuto does.
+	Private Sub FitRows()
+		Dim rowHeight As Integer = MathHelper.Max(CInt(DataSheet.Rows.Default.Height), CInt(DataSheet.GetPreferredRowHeight(0)))
+		DataSheet.Rows(0, MathHelper.Max(DataSheet.NonEmptyRowCount - 1, 0)).Height = rowHeight
+	End Sub
+
+	' Rows above and columns left of the active cell stay in place while the rest scrolls.
+	Private Sub ToggleFreezePanes()
+		Menu_View_FreezePanes.Checked = Not Menu_View_FreezePanes.Checked
+		If Menu_View_FreezePanes.Checked Then
+			DataSheet.FrozenRowCount = DataSheet.ActiveRowIndex
+			DataSheet.FrozenColumnCount = DataSheet.ActiveColumnIndex
+		Else
+			DataSheet.FrozenRowCount = 0
+			DataSheet.FrozenColumnCount = 0
+		End If
+	End Sub
+
+	' ---- the variable information panel
+	Private Sub ShowVarInfo()
+		SetVarInfoShowing(True)
+	End Sub
+
+	' Shows the panel with all its rows: a collapsed panel is opened to its last height.
+	Private Sub VarInfoManuallyShowAllInfo()
+		SetVarInfoShowing(True)
+		If SplitContainer1.SplitterDistance = SplitContainer1.Panel1MinSize AndAlso _lastSplitterDistance > SplitContainer1.Panel1MinSize Then
+			SplitContainer1.SplitterDistance = _lastSplitterDistance
+		End If
+	End Sub
+
+	' The information sheet's columns line up with the data columns.
+	Private Sub ResizeVariableInfoSheet()
+		For i As Integer = 0 To MathHelper.Min(DataSheet.ColumnCount, VarInfoSheet.ColumnCount) - 1
+			VarInfoSheet.Columns(i).Width = DataSheet.Columns(i).Width
+		Next i
+	End Sub
+
+	' ---- the formula panel's button and menu item follow the expand button
+	Private Sub SetFormulaViewButton(ByVal Source As RENLEVO1.ButtonNC)
+		FormulaViewButton.Image = Source.Image
+	End Sub
+
+	Private Sub cmd_VV_Toggle_CollapseShort(ByVal Tip As System.Windows.Forms.ToolTip)
+		RightFormulaPanelToolTip.SetToolTip(FormulaViewButton, Tip.GetToolTip(btt_VV_Expand))
+		ShowLeftFormulaPanelMenu.Image = FormulaViewButton.Image
+	End Sub
+
+	' ---- the cell value box and the status line
+	Private Sub EnhancedCodeTextBox_Change(ByVal Value As Object)
+		If Value Is Nothing Then
+			EnhancedCodeTextBox.Text = ""
+		Else
+			EnhancedCodeTextBox.Text = CStr(Value)
+		End If
+	End Sub
+
+	Private Sub UpdateStatusLine(ByVal Value As Object)
+		UpdateStatusLabels()
+		EnhancedCodeTextBox_Change(Value)
+	End Sub
+
+	' The grid shows its first rows and columns; with SetActive the first cell becomes active.
+	Private Sub SetSheetTop(ByVal SetActive As Boolean)
+		FpSpread1.SetViewportTopRow(0, 0)
+		FpSpread1.SetViewportLeftColumn(0, 0)
+		FpSpread2.SetViewportLeftColumn(0, 0)
+		If SetActive Then DataSheet.SetActiveCell(0, 0)
+	End Sub
+
+	' The Cut toolbar buttons are there only in the view that uses them.
+	Private Sub LoadCutItem(ByVal Show As Boolean)
+		Btn_Cut1_Start.Visible = Show
+		Btn_Cut1_End.Visible = Show
+	End Sub
+
+	' After the sheets are rebuilt each spread shows its sheet from the first cell.
+	Private Sub SpreadSheetInit()
+		FpSpread1.ActiveSheet = DataSheet
+		If ViewMode = ImportSettings.ViewMode2.Primary Then
+			FpSpread2.ActiveSheet = VarInfoSheet
+		Else
+			FpSpread2.ActiveSheet = VarInfoSheetVertical
+		End If
+		DataSheet.Models.Selection.ClearSelection()
+		SetSheetTop(True)
+	End Sub
+
+	' The data sheet, as the undo actions of other files reach it.
+	Friend ReadOnly Property PreviewSheetView() As FarPoint.Win.Spread.SheetView
+		Get
+			Return DataSheet
+		End Get
+	End Property
+
+	' A sheet is read only after its open cell edit is committed.
+	Friend Sub PrepareSheet(ByVal Sheet As FarPoint.Win.Spread.SheetView)
+		If Sheet Is DataSheet AndAlso FpSpread1.EditMode Then FpSpread1.EditMode = False
+		If FpSpread2.ActiveSheet Is Sheet AndAlso FpSpread2.EditMode Then FpSpread2.EditMode = False
+	End Sub
+
+	' The data sheet gets at least the columns and rows that are about to be written.
+	Friend Sub PrepareSheet(ByVal NumCols As Integer, ByVal NumRows As Integer)
+		If DataSheet.ColumnCount < NumCols Then AddSpreadColumns(DataSheet.ColumnCount + 1, NumCols - DataSheet.ColumnCount)
+		If DataSheet.RowCount < NumRows Then AddSpreadRows(DataSheet.RowCount + 1, NumRows - DataSheet.RowCount)
+	End Sub
+
+	' Removes NumRows rows from the 0-based row FirstRow, the reverse of AddSpreadRows.
+	Friend Sub DeleteSpreadRows(ByVal FirstRow As Integer, ByVal NumRows As Integer)
+		DataSheet.RemoveRows(FirstRow, NumRows)
+		ReportSettings.CurrNRow = ReportSettings.CurrNRow - NumRows
+		If Not VarInfoShowingFlag And ViewMode = ImportSettings.ViewMode2.Hidden Then DataSheet.RowHeader.Columns(0).Width = FindRowLabelWidth()
+		VarInfoSheetVertical.RowHeader.Columns(0).Width = DataSheet.RowHeader.Columns(0).Width
+	End Sub
 End Class
 End Namespace

@@ -1,0 +1,14 @@
+// Stand-in for the grid control's edit-mode events: EditModeOn when a cell's editor opens,
+// EditModeOff when it closes (committed or cancelled).
+using System;
+
+namespace FarPoint.Win.Spread
+{
+    public partial class FpSpread
+    {
+        public event EventHandler EditModeOn;
+        public event EventHandler EditModeOff;
+        void OnEditModeOn() => EditModeOn?.Invoke(this, EventArgs.Empty);
+        void OnEditModeOff() => EditModeOff?.Invoke(this, EventArgs.Empty);
+    }
+}
