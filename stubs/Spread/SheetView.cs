@@ -79,7 +79,7 @@ namespace FarPoint.Win.Spread
 
     /// <summary>One sheet of a grid.</summary>
     [DesignTimeVisible(false), ToolboxItem(false)]
-    public class SheetView : Component, ISupportInitialize
+    public partial class SheetView : Component, ISupportInitialize
     {
         internal readonly CellStore store = new CellStore();
         internal readonly AxisStore rowData = new AxisStore(), colData = new AxisStore();

@@ -300,5 +300,26 @@ Partial Public NotInheritable Class GridForm
 		If Not VarInfoShowingFlag And ViewMode = ImportSettings.ViewMode2.Hidden Then DataSheet.RowHeader.Columns(0).Width = FindRowLabelWidth()
 		VarInfoSheetVertical.RowHeader.Columns(0).Width = DataSheet.RowHeader.Columns(0).Width
 	End Sub
+
+	' A saved file goes to the top of the recent-file list (one entry a line, the name as its
+	' first field), once, and the File menu is rebuilt from the list.
+	Private Sub SaveFileMenu(ByVal FileName As String)
+		Dim ListPath As String = ReportSettings.LastDirectory & StringTable2.GetText(271913)
+		Dim Separator As String = StringTable2.GetText(76844)
+		Dim Entries As New System.Collections.Generic.List(Of String)
+		Entries.Add(FileName & Separator)
+		If System.IO.File.Exists(ListPath) Then
+			For Each Line As String In System.IO.File.ReadAllLines(ListPath)
+				If Line.Trim <> "" AndAlso Strings.Split(Line.Trim, Separator)(0).Trim <> FileName And Entries.Count < 20 Then Entries.Add(Line)
+			Next
+		End If
+		System.IO.File.WriteAllLines(ListPath, Entries.ToArray())
+		FileMenuUpdate()
+	End Sub
+
+	' Automatic recalculation of the transformations on and off, as an undoable change.
+	Private Sub ToggleAutoRecalcTransState()
+		SetRecalcLocked(Not TransformTable.CalcAtOpening, True)
+	End Sub
 End Class
 End Namespace
