@@ -95,7 +95,7 @@ Namespace BRAVATRO
             FpSpread1.EditingControl.ContextMenuStrip = Context_EditSSGrd_Formula
             Context_Formula_Undo.Enabled = False
 
-            _cellSourceKind = ImportSettings.EditMode.DataEntry
+            _cellSourceKind = ImportSettings.EditMode.DataCell
 
             Dim RefSpread As FpSpread = FpSpread1
             SpreadHelpers.SetActiveCellText(RefSpread, _savedCellValue)
@@ -296,7 +296,7 @@ Namespace BRAVATRO
             FpSpread2.EditingControl.ContextMenuStrip = Context_EditSSGrd_Formula
             Context_Formula_Undo.Enabled = False
 
-            _cellSourceKind = ImportSettings.EditMode.VariableInfo
+            _cellSourceKind = ImportSettings.EditMode.VarInfoCell
 
             Dim RefSpread As FpSpread = FpSpread2
             SpreadHelpers.SetActiveCellText(RefSpread, _savedCellValue)
