@@ -1,0 +1,78 @@
+namespace Extreme.Statistics.Distributions
+{
+    using System;
+
+    /// <summary>
+    /// Base class of the probability distributions.
+    /// </summary>
+    public abstract class Distribution
+    {
+        /// <summary>Gets the mean of the distribution.</summary>
+        public abstract double Mean { get; }
+
+        /// <summary>Gets the variance of the distribution.</summary>
+        public abstract double Variance { get; }
+
+        /// <summary>Gets the skewness of the distribution.</summary>
+        public abstract double Skewness { get; }
+
+        /// <summary>Gets the kurtosis of the distribution.</summary>
+        public abstract double Kurtosis { get; }
+
+        /// <summary>Gets the standard deviation of the distribution.</summary>
+        public virtual double StandardDeviation
+        {
+            get { return Math.Sqrt(Variance); }
+        }
+    }
+
+    /// <summary>
+    /// Base class of the continuous probability distributions.
+    /// </summary>
+    public abstract class ContinuousDistribution : Distribution
+    {
+        /// <summary>Gets the probability density at <paramref name="x"/>.</summary>
+        public abstract double ProbabilityDensityFunction(double x);
+
+        /// <summary>Gets the probability that a value is at most <paramref name="x"/>.</summary>
+        public abstract double DistributionFunction(double x);
+
+        /// <summary>Gets a random value from the distribution.</summary>
+        public abstract double Sample(Random random);
+
+        /// <summary>
+        /// Gets the value at which the distribution function reaches <paramref name="probability"/>.
+        /// </summary>
+        /// <remarks>Brackets the value by doubling outward from the mean, then bisects.</remarks>
+        public virtual double InverseDistributionFunction(double probability)
+        {
+            if (probability < 0 || probability > 1)
+                throw new ArgumentOutOfRangeException("probability");
+            double center = Mean;
+            if (Double.IsNaN(center) || Double.IsInfinity(center)) center = 0.0;
+            double step = 1.0;
+            double low = center - step, high = center + step;
+            while (DistributionFunction(low) > probability && step < 1e300)
+            {
+                step *= 2;
+                low = center - step;
+            }
+            step = 1.0;
+            while (DistributionFunction(high) < probability && step < 1e300)
+            {
+                step *= 2;
+                high = center + step;
+            }
+            for (int i = 0; i < 2000; i++)
+            {
+                double mid = 0.5 * (low + high);
+                if (mid == low || mid == high) break;
+                if (DistributionFunction(mid) < probability)
+                    low = mid;
+                else
+                    high = mid;
+            }
+            return 0.5 * (low + high);
+        }
+    }
+}
