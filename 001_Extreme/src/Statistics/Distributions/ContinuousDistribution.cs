@@ -1,6 +1,7 @@
 namespace Extreme.Statistics.Distributions
 {
     using System;
+    using Extreme.Mathematics;
 
     /// <summary>
     /// Base class of the probability distributions.
@@ -37,8 +38,17 @@ namespace Extreme.Statistics.Distributions
         /// <summary>Gets the probability that a value is at most <paramref name="x"/>.</summary>
         public abstract double DistributionFunction(double x);
 
-        /// <summary>Gets a random value from the distribution.</summary>
-        public abstract double Sample(Random random);
+        /// <summary>Gets a random value from the distribution (by inverting the distribution function).</summary>
+        public virtual double Sample(Random random)
+        {
+            return InverseDistributionFunction(random.NextDouble());
+        }
+
+        /// <summary>Gets the range outside which the probability density is zero.</summary>
+        public virtual Interval Support
+        {
+            get { return new Interval(Double.NegativeInfinity, Double.PositiveInfinity); }
+        }
 
         /// <summary>
         /// Gets the value at which the distribution function reaches <paramref name="probability"/>.
@@ -50,12 +60,13 @@ namespace Extreme.Statistics.Distributions
                 throw new ArgumentOutOfRangeException("probability");
             double center = Mean;
             if (Double.IsNaN(center) || Double.IsInfinity(center)) center = 0.0;
+            Interval support = Support;
             double step = 1.0;
-            double low = center - step, high = center + step;
-            while (DistributionFunction(low) > probability && step < 1e300)
+            double low = Math.Max(center - step, support.LowerBound), high = center + step;
+            while (DistributionFunction(low) > probability && step < 1e300 && low > support.LowerBound)
             {
                 step *= 2;
-                low = center - step;
+                low = Math.Max(center - step, support.LowerBound);
             }
             step = 1.0;
             while (DistributionFunction(high) < probability && step < 1e300)

@@ -26,6 +26,17 @@ namespace Extreme.Statistics.Distributions
             get { return standard; }
         }
 
+        /// <summary>
+        /// Gets the interval around <paramref name="mean"/> that holds the central
+        /// <paramref name="confidenceLevel"/> part of a normal distribution with standard deviation
+        /// <paramref name="standardError"/>.
+        /// </summary>
+        public static Interval GetConfidenceInterval(double mean, double standardError, double confidenceLevel)
+        {
+            double z = Standard.InverseDistributionFunction(0.5 + 0.5 * confidenceLevel);
+            return new Interval(mean - z * standardError, mean + z * standardError);
+        }
+
         public override double Mean { get { return mean; } }
         public override double Variance { get { return standardDeviation * standardDeviation; } }
         public override double StandardDeviation { get { return standardDeviation; } }

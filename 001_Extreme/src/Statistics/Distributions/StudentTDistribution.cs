@@ -20,6 +20,17 @@ namespace Extreme.Statistics.Distributions
         /// <summary>Gets the degrees of freedom.</summary>
         public double DegreesOfFreedom { get { return degreesOfFreedom; } }
 
+        /// <summary>
+        /// Gets the interval around <paramref name="mean"/> that holds the central
+        /// <paramref name="confidenceLevel"/> part of a t distribution with the given degrees of
+        /// freedom scaled by <paramref name="standardError"/>.
+        /// </summary>
+        public static Interval GetConfidenceInterval(double mean, double standardError, double confidenceLevel, double degreesOfFreedom)
+        {
+            double t = new StudentTDistribution(degreesOfFreedom).InverseDistributionFunction(0.5 + 0.5 * confidenceLevel);
+            return new Interval(mean - t * standardError, mean + t * standardError);
+        }
+
         public override double Mean { get { return degreesOfFreedom > 1 ? 0.0 : Double.NaN; } }
         public override double Variance
         {

@@ -1,6 +1,7 @@
 namespace Extreme.Statistics.Tests
 {
     using System;
+    using Extreme.Mathematics;
     using Extreme.Statistics.Distributions;
 
     /// <summary>
@@ -75,6 +76,12 @@ namespace Extreme.Statistics.Tests
                         return 2.0 * Math.Min(lower, 1.0 - lower);
                 }
             }
+        }
+
+        /// <summary>Gets the confidence interval of the tested quantity, for tests that have one.</summary>
+        public virtual Interval GetConfidenceInterval(double confidenceLevel)
+        {
+            throw new NotSupportedException();
         }
 
         /// <summary>Gets whether the null hypothesis is rejected at <see cref="SignificanceLevel"/>.</summary>
