@@ -12,6 +12,22 @@ Module AppContext
     ''' Hands out the program's forms. A form that was closed is made again on the next request.
     ''' </summary>
     Partial Public Class GrdSheetHost
+        Private _gettingStartedFrm As BRAVATRO.GettingStartedFrm
+
+        ''' <summary>The getting-started window; a new one is made when none is open.</summary>
+        Public ReadOnly Property GettingStartedFrm As BRAVATRO.GettingStartedFrm
+            Get
+                If _gettingStartedFrm Is Nothing OrElse _gettingStartedFrm.IsDisposed Then
+                    _gettingStartedFrm = New BRAVATRO.GettingStartedFrm
+                End If
+                Return _gettingStartedFrm
+            End Get
+        End Property
+
+        ''' <summary>A new fill-defaults dialog for each call.</summary>
+        Public Function CreateFillDefaultForm() As BRAVATRO.FillDefaultFrm
+            Return New BRAVATRO.FillDefaultFrm
+        End Function
     End Class
 
     Public ReadOnly ChartFormFactory As New GrdSheetHost
