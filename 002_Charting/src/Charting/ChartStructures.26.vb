@@ -166,6 +166,30 @@ Partial Module ChartStructures
 		Friend Function SerializeToString() As String
 			Return SerializeLine()
 		End Function
+
+		''' <summary>
+		''' An inactive, empty pie label with the default font, as ParseLine gives for an empty
+		''' string.
+		''' </summary>
+		Friend Sub Initialize()
+			ParseLine("")
+		End Sub
+
+		''' <summary>A default pie label (see Initialize) with Active set to a and the text t; CopyX is the same.</summary>
+		Friend Sub SetText(ByVal a As Integer, ByVal t As String)
+			Initialize()
+			Active = a
+			Text = t
+		End Sub
+
+		Friend Sub CopyX(ByVal a As Integer, ByVal t As String)
+			SetText(a, t)
+		End Sub
+
+		''' <summary>Reset with eight layout values is SetLayout.</summary>
+		Friend Sub Reset(ByVal LayIn As Integer, ByVal ExtraRad As Integer, ByVal _Decimals As Integer, ByVal Rot As Integer, ByVal HorAlign As Integer, ByVal VertAl As Integer, ByVal Above As Integer, ByVal Below As Integer)
+			SetLayout(LayIn, ExtraRad, _Decimals, Rot, HorAlign, VertAl, Above, Below)
+		End Sub
 	End Structure
 
 	''' <summary>
