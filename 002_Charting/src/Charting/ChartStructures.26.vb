@@ -186,6 +186,14 @@ Partial Module ChartStructures
 			SetText(a, t)
 		End Sub
 
+		''' <summary>
+		''' Makes the two layout entries (0 and 1) that ParseLine and SetLayout fill.
+		''' </summary>
+		Private Sub InitializeArrays()
+			ReDim ExtraRadius(1), Decimals(1), HortAlign(1), LocationH(1), LocationV(1), MarginAbove(1)
+			ReDim MarginBelow(1), Rotation(1), ShiftH(1), ShiftV(1), VertAlign(1), VertPosition(1)
+		End Sub
+
 		''' <summary>Reset with eight layout values is SetLayout.</summary>
 		Friend Sub Reset(ByVal LayIn As Integer, ByVal ExtraRad As Integer, ByVal _Decimals As Integer, ByVal Rot As Integer, ByVal HorAlign As Integer, ByVal VertAl As Integer, ByVal Above As Integer, ByVal Below As Integer)
 			SetLayout(LayIn, ExtraRad, _Decimals, Rot, HorAlign, VertAl, Above, Below)
