@@ -161,6 +161,22 @@ Partial Module ChartStructures
             Return s
         End Function
 
+        ''' <summary>
+        ''' Serialize, ToSerializedString and assignOutputString are the names the callers use for
+        ''' ToKeyString, which writes the fields in the order Initialize reads them.
+        ''' </summary>
+        Friend Function Serialize() As String
+            Return ToKeyString()
+        End Function
+
+        Friend Function ToSerializedString() As String
+            Return ToKeyString()
+        End Function
+
+        Friend Function assignOutputString() As String
+            Return ToKeyString()
+        End Function
+
     End Structure
 
     <Serializable()>

@@ -66,7 +66,7 @@ Module Tolerances
     Public Line1Separator As String = ChrW(&HE108)
     Public LineGroupsSeparator As String = ChrW(&HE109)
     Public RecordSeparator As String = ChrW(&HE10A)
-    Public SettingDivider As String = ChrW(&HE10B)
+    Public SettingDivider As String = ReportSettings.PlotDelimiter
     Public SubFieldDelimiter As String = ChrW(&HE10C)
 
     Public PageLayout As New PageLayoutType
