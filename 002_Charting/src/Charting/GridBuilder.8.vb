@@ -94,7 +94,7 @@ Partial Friend NotInheritable Class GridBuilder
         PageType.PageTitle.Line1a = SectionTitles(2)
         PageType.PageTitle.Line1b = RowNames(_targetIndex)
         PageType.PageTitle.Line2a = StringTable2.GetText(907903)
-        PageType.PageTitle.Line2b = Separator
+        PageType.PageTitle.Line2b = Tolerances.Separator
         ' The third line is set empty so that it does not carry over text from a page built
         ' earlier.
         PageType.PageTitle.Line3a = ""

@@ -117,7 +117,7 @@ Partial Module ReportPrinter
                         LayoutSettings.MaxCount = 21474836
                         LayoutSettings.TwipsPerPoint = 0
                     Else
-                        If PageOrientation = ReportPrinter.Orientation2.Portrait Then
+                        If Tolerances.PageOrientation = ReportPrinter.Orientation2.Portrait Then
                             ' A PageLayout portrait page with any header set has a usable height
                             ' of (1170 - 30 - 50) / 100 = 10.9.
                             h = (.PageSize.Height - .PageMargins.Top - .PageMargins.Bottom) / 100
@@ -175,7 +175,7 @@ Partial Module ReportPrinter
                 Case Else
                     .PageSize = New PageSize(850, 1100)
             End Select
-            If PageOrientation = ReportPrinter.Orientation2.Landscape Then
+            If Tolerances.PageOrientation = ReportPrinter.Orientation2.Landscape Then
                 .Landscape = True
             Else
                 .Landscape = False

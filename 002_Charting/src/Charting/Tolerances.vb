@@ -89,12 +89,28 @@ Module Tolerances
     Public CurveColorGroupNumLevels As Integer
     Public GroupTypeCount As Integer
     Public MaxColumns As Integer
-    Public PageOrientation As Integer
+    ''' <summary>The same setting as ReportSettings.PageOrientation.</summary>
+    Public Property PageOrientation As Integer
+        Get
+            Return ReportSettings.PageOrientation
+        End Get
+        Set(value As Integer)
+            ReportSettings.PageOrientation = value
+        End Set
+    End Property
     Public ReportRowLimit As Integer
     Public ReverseOrder As Integer
     Public TechMethod As Integer
     Public ThinBorders As Boolean
-    Public DefaultRadius As Double
+    ''' <summary>The same setting as ReportSettings.DefaultRadius.</summary>
+    Public Property DefaultRadius As Double
+        Get
+            Return ReportSettings.DefaultRadius
+        End Get
+        Set(value As Double)
+            ReportSettings.DefaultRadius = value
+        End Set
+    End Property
     Public HasStarted As Boolean
 
     Public LastBold As Integer

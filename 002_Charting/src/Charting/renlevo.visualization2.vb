@@ -99,7 +99,7 @@ Partial Module LineRenderer
                 radius = symbol.Radius
                 ' PcntSize is a percent, so Radius 5 at 150 gives 7.5. A PcntSize of 0 or less
                 ' ignores Radius and uses DefaultRadius, and the result is clamped to at least 1.
-                If symbol.PcntSize > 0 Then radius = CSng(radius * symbol.PcntSize * 0.01) Else radius = DefaultRadius
+                If symbol.PcntSize > 0 Then radius = CSng(radius * symbol.PcntSize * 0.01) Else radius = ReportSettings.DefaultRadius
                 If radius <= 0 Then radius = 1
                 diameter = radius + radius
 
@@ -236,7 +236,7 @@ Partial Module LineRenderer
                 ' gives 6.5, and PcntSize 200 then gives 13. As with circles, a PcntSize of 0 or
                 ' less uses DefaultRadius unscaled.
                 starRadius = symbol.Radius * radiusScale
-                If symbol.PcntSize > 0 Then starRadius = CSng(starRadius * symbol.PcntSize * 0.01) Else starRadius = DefaultRadius
+                If symbol.PcntSize > 0 Then starRadius = CSng(starRadius * symbol.PcntSize * 0.01) Else starRadius = ReportSettings.DefaultRadius
                 If starRadius <= 0 Then starRadius = 1
                 starDiameter = starRadius + starRadius
 
@@ -293,7 +293,7 @@ Partial Module LineRenderer
                 ' 2 while outerRadius becomes DefaultRadius. Example: Radius 5, PcntSize 100 on
                 ' ALT_DIAMOND gives outer 5 * 1.1 * 100 * 0.011 = 6.05 and inner 2.4 * 100 * 0.011
                 ' = 2.64.
-                If symbol.PcntSize > 0 Then outerRadius = outerRadius * symbol.PcntSize * diamondFactor : innerRadius = innerRadius * symbol.PcntSize * diamondFactor Else outerRadius = DefaultRadius
+                If symbol.PcntSize > 0 Then outerRadius = outerRadius * symbol.PcntSize * diamondFactor : innerRadius = innerRadius * symbol.PcntSize * diamondFactor Else outerRadius = ReportSettings.DefaultRadius
                 If outerRadius <= 0 Then outerRadius = 1
                 diamondDiameter = outerRadius + outerRadius
 
@@ -359,7 +359,7 @@ Partial Module LineRenderer
                 ' The base font size is 9 * Radius / DefaultRadius, so a Radius equal to
                 ' DefaultRadius gives 9. PcntSize 200 then doubles it to 18. A zero result, as
                 ' from Radius 0, falls back to 9.
-                charFontSize = CDec((9 * symbol.Radius) / DefaultRadius)
+                charFontSize = CDec((9 * symbol.Radius) / ReportSettings.DefaultRadius)
                 If charFontSize = 0 Then charFontSize = CDec(9)
                 If symbol.PcntSize > 0 Then
                     ' Radius 5 at PcntSize 100 gives a brush square of 5 * 100 * 0.024 = 12.
@@ -412,7 +412,7 @@ Partial Module LineRenderer
                 ' Text must not be Nothing, because Length is read directly. An empty string draws
                 ' nothing and creates no brush or font.
                 If symbol.Shape.Text.Length > 0 Then
-                    textFontSize = CDec((9 * symbol.Radius) / DefaultRadius)
+                    textFontSize = CDec((9 * symbol.Radius) / ReportSettings.DefaultRadius)
                     If textFontSize = 0 Then textFontSize = CDec(9)
                     If symbol.PcntSize > 0 Then
                         textSize = CSng(symbol.Radius * symbol.PcntSize * 0.024)
@@ -455,7 +455,7 @@ Partial Module LineRenderer
                 ' As with custom text, Text must not be Nothing, and an empty string draws
                 ' nothing.
                 If symbol.Shape.Text.Length > 0 Then
-                    unicodeFontSize = CDec((9 * symbol.Radius) / DefaultRadius)
+                    unicodeFontSize = CDec((9 * symbol.Radius) / ReportSettings.DefaultRadius)
                     If unicodeFontSize = 0 Then unicodeFontSize = CDec(9)
                     If symbol.PcntSize > 0 Then
                         unicodeSize = CSng(symbol.Radius * symbol.PcntSize * 0.024)
@@ -507,7 +507,7 @@ Partial Module LineRenderer
                     lineWidth = CSng(symbol.PcntSize * 0.02)
                 Else
                     lineWidth = 2
-                    halfLength = DefaultRadius
+                    halfLength = ReportSettings.DefaultRadius
                     lineSize = symbol.Radius * 4
                 End If
 
