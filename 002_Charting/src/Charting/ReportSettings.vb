@@ -30,6 +30,8 @@ Module ReportSettings
         Public SectionSpacing As Integer
         Public TitleCount As Integer
         Public TitleFontSize As Integer
+        Public TitleFormat As Integer
+        Public ColumnWidth As Integer
         Public TwipsPerPoint As Double
     End Class
 
@@ -98,6 +100,11 @@ Module ReportSettings
         Public outputTemplate As String
         Public StartupPath As String
         Public templateDir As String
+        Public AppendMode As Integer
+        Public ClearState As Integer
+        Public TitleCount As Integer
+        Public Level As Integer
+        Public Heading As String
     End Class
 
     ''' <summary>The colors of the program's forms, lines and tables.</summary>
@@ -179,6 +186,8 @@ Module ReportSettings
     ''' <summary>A function of the formula language and the number of its arguments.</summary>
     Public Structure FunctionEntry
         Public Name As String
+        Public Label As String
+        Public Category As Integer
         Public ArgumentCount As Integer
     End Structure
 
@@ -492,6 +501,7 @@ Module ReportSettings
     ''' <summary>Marks a reference line fixed at the axis end; differs from the unset marker -1.7E+308.</summary>
     Public Const cdEND_FIXED As Double = -1.69E+308
 
+    Public ColumnCount As Integer
     Public LayoutSettings As New LayoutSettingsType
     Public SheetState As New SheetStateType
     Public SelectionCache As New SelectionCacheType
