@@ -80,7 +80,7 @@ Partial Module ReportPrinter
             SetPosition(report, 1, 1)
             startCount = LayoutSettings.CurrentCount
             If TitleInfo.Kind = MessageKinds.MessageKind.Online Then
-                WriteNote("Online: " & TitleInfo.OnlineName & " Online Date: " & System.DateTime.FromOADate(TitleInfo.OnlineDate).ToShortDateString & " ", 0, report)
+                WriteText("Online: " & TitleInfo.OnlineName & " Online Date: " & System.DateTime.FromOADate(TitleInfo.OnlineDate).ToShortDateString & " ", 0, report)
                 Commit(report)
             End If
             If CenterTitles = 1 Then
@@ -94,7 +94,7 @@ Partial Module ReportPrinter
                     Next
                     Commit(report)
                 End If
-                WriteHeading(True, report.PageTitle.Title, 0, report)
+                AddTitleEntry(True, 0, report.PageTitle.Title, report)
             Else
                 If Len(HeaderLines) > 0 Then
                     count = LineParser.GetColumnCount(HeaderLines, "/", parts)
@@ -104,7 +104,7 @@ Partial Module ReportPrinter
                     Next
                     Commit(report)
                 End If
-                WriteHeading(False, report.PageTitle.Title, 0, report)
+                AddTitleEntry(False, 0, report.PageTitle.Title, report)
             End If
             SetPosition(report, 0, 0)
             report.Size = 10
@@ -207,7 +207,7 @@ Partial Module ReportPrinter
         SetTabStops(ruler, 7, (12 / 24), 3.5, 4.5, 5, 6, 7, 7.9, 0, 1, 1, 1, 1, 1, 1)
         ApplyTabsToSelection(report.TitleRuler, report)
         SetPosition(report, 1, 1)
-        WriteHeading(True, report.PageTitle.Title, 0, report)
+        AddTitleEntry(True, 0, report.PageTitle.Title, report)
         SetPosition(report, 0, 0)
         ApplyTabsToSelection(ruler, report)
         ' DateTime.Now is appended using the current culture's default format.
@@ -291,10 +291,10 @@ Partial Module ReportPrinter
         Dim cell As PlotData.Cell3
         ' All items share one cell built from the report's bold flag, the default font and the
         ' current text color.
-        cell.FontInfo.Bold = report.Bold
-        cell.FontInfo.FontName = DefaultFont.Font.FontName
-        cell.FontInfo.Size = DefaultFont.Font.Size
-        cell.ForeColor = System.Drawing.Color.FromName(TextColorName)
+        cell.Font.Bold = report.Bold
+        cell.Font.FontName = DefaultFont.Font.FontName
+        cell.Font.Size = DefaultFont.Font.Size
+        cell.Color = System.Drawing.Color.FromName(TextColorName)
         last = values.GetUpperBound(0) '9/25/98
         For index As Integer = 1 To last - 1
             ' text starts as Nothing, which += treats as an empty string.
