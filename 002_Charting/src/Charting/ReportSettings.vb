@@ -100,11 +100,6 @@ Module ReportSettings
         Public outputTemplate As String
         Public StartupPath As String
         Public templateDir As String
-        Public AppendMode As Integer
-        Public ClearState As Integer
-        Public TitleCount As Integer
-        Public Level As Integer
-        Public Heading As String
     End Class
 
     ''' <summary>The colors of the program's forms, lines and tables.</summary>

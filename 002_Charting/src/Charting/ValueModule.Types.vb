@@ -1,18 +1,6 @@
 Namespace Charting
 Partial Module ValueModule
 
-    ''' <summary>The smallest and largest value selected from a variable.</summary>
-    <Serializable()> _
-    Public Structure GetValueSelectType
-        Implements ICloneable
-        Public minimum As Double
-        Public maximum As Double
-
-        Friend Function Clone() As Object Implements ICloneable.Clone
-            Return DirectCast(MemberwiseClone(), GetValueSelectType)
-        End Function
-    End Structure
-
     ''' <summary>The kinds of data file the program reads and writes.</summary>
     Enum _FileList
         Untitled = 0
