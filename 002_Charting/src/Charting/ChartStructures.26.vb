@@ -596,6 +596,50 @@ Partial Module ChartStructures
 				Next
 			End If
 		End Sub
+
+		''' <summary>
+		''' Five default titles and their comments, as ParseFiveTitles gives for an empty string.
+		''' The other names below are the ones the callers use for this setting.
+		''' </summary>
+		Friend Sub Initialize()
+			ParseFiveTitles("")
+		End Sub
+
+		Friend Sub Init()
+			Initialize()
+		End Sub
+
+		Friend Sub Reset()
+			Initialize()
+		End Sub
+
+		Friend Sub Clear()
+			Initialize()
+		End Sub
+
+		Friend Sub InitArrays()
+			Initialize()
+		End Sub
+
+		Friend Sub InitializeVariables()
+			Initialize()
+		End Sub
+
+		Friend Sub FormDefaults()
+			Initialize()
+		End Sub
+
+		Friend Sub SetDefaults()
+			Initialize()
+		End Sub
+
+		Friend Sub AllocateArrays()
+			Initialize()
+		End Sub
+
+		Friend Sub Erase_TitlesStructure()
+			Initialize()
+		End Sub
 	End Structure
 
 	#End Region
