@@ -135,6 +135,11 @@ Partial Module ChartStructures
 			Initialize(c)
 		End Sub
 
+		''' <summary>Pref with a 32-bit ARGB number, as the symbol code passes its colors.</summary>
+		Friend Sub Pref(ByVal argb As Integer)
+			Initialize(Color.FromArgb(argb))
+		End Sub
+
 		Friend Sub Set_Fill(ByVal c As Color)
 			Initialize(c)
 		End Sub

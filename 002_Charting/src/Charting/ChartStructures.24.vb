@@ -616,6 +616,13 @@ Namespace Charting
             End Sub
 
             ''' <summary>
+            ''' The two-value Initialize with the color given as a Color rather than an ARGB number.
+            ''' </summary>
+            Friend Sub Initialize(ByVal Symbol As Integer, ByVal NewColor As Color)
+                Initialize(Symbol, NewColor.ToArgb())
+            End Sub
+
+            ''' <summary>
             ''' Unlike the first overload, the border width here follows ThinBorders for every
             ''' symbol, 9999 included, and the border color is given separately.
             ''' </summary>
