@@ -166,6 +166,38 @@ Partial Module ChartStructures
 		Friend Function SerializeToString() As String
 			Return SerializeLine()
 		End Function
+
+		''' <summary>
+		''' An inactive, empty pie label with the default font, as ParseLine gives for an empty
+		''' string.
+		''' </summary>
+		Friend Sub Initialize()
+			ParseLine("")
+		End Sub
+
+		''' <summary>A default pie label (see Initialize) with Active set to a and the text t; CopyX is the same.</summary>
+		Friend Sub SetText(ByVal a As Integer, ByVal t As String)
+			Initialize()
+			Active = a
+			Text = t
+		End Sub
+
+		Friend Sub CopyX(ByVal a As Integer, ByVal t As String)
+			SetText(a, t)
+		End Sub
+
+		''' <summary>
+		''' Makes the two layout entries (0 and 1) that ParseLine and SetLayout fill.
+		''' </summary>
+		Private Sub InitializeArrays()
+			ReDim ExtraRadius(1), Decimals(1), HortAlign(1), LocationH(1), LocationV(1), MarginAbove(1)
+			ReDim MarginBelow(1), Rotation(1), ShiftH(1), ShiftV(1), VertAlign(1), VertPosition(1)
+		End Sub
+
+		''' <summary>Reset with eight layout values is SetLayout.</summary>
+		Friend Sub Reset(ByVal LayIn As Integer, ByVal ExtraRad As Integer, ByVal _Decimals As Integer, ByVal Rot As Integer, ByVal HorAlign As Integer, ByVal VertAl As Integer, ByVal Above As Integer, ByVal Below As Integer)
+			SetLayout(LayIn, ExtraRad, _Decimals, Rot, HorAlign, VertAl, Above, Below)
+		End Sub
 	End Structure
 
 	''' <summary>
@@ -563,6 +595,50 @@ Partial Module ChartStructures
 					Comments(commentIndex).ParseFromString(fields(index))
 				Next
 			End If
+		End Sub
+
+		''' <summary>
+		''' Five default titles and their comments, as ParseFiveTitles gives for an empty string.
+		''' The other names below are the ones the callers use for this setting.
+		''' </summary>
+		Friend Sub Initialize()
+			ParseFiveTitles("")
+		End Sub
+
+		Friend Sub Init()
+			Initialize()
+		End Sub
+
+		Friend Sub Reset()
+			Initialize()
+		End Sub
+
+		Friend Sub Clear()
+			Initialize()
+		End Sub
+
+		Friend Sub InitArrays()
+			Initialize()
+		End Sub
+
+		Friend Sub InitializeVariables()
+			Initialize()
+		End Sub
+
+		Friend Sub FormDefaults()
+			Initialize()
+		End Sub
+
+		Friend Sub SetDefaults()
+			Initialize()
+		End Sub
+
+		Friend Sub AllocateArrays()
+			Initialize()
+		End Sub
+
+		Friend Sub Erase_TitlesStructure()
+			Initialize()
 		End Sub
 	End Structure
 
