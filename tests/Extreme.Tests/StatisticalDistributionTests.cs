@@ -48,5 +48,8 @@ public class StatisticalDistributionTests
         Assert.Equal(-0.3 / Math.Sqrt(0.0072), test.Statistic, 12);
         Assert.Equal(0.000406952017444959, test.PValue, 12);
         Assert.True(test.Reject());
+        // The one-tailed lower alternative takes the lower tail only: half the two-tailed value.
+        var lower = new TwoSampleZTest(100, 0.3, 50, 0.6, HypothesisType.OneTailedLower);
+        Assert.Equal(0.000406952017444959 / 2, lower.PValue, 12);
     }
 }

@@ -80,6 +80,19 @@ namespace Extreme.Mathematics
         }
 
         /// <summary>
+        /// Gets the number of ways to choose <paramref name="k"/> items out of <paramref name="n"/>.
+        /// </summary>
+        public static double Combinations(int n, int k)
+        {
+            if (k < 0 || k > n) return 0.0;
+            if (k > n - k) k = n - k;
+            double result = 1.0;
+            for (int i = 1; i <= k; i++)
+                result = result * (n - k + i) / i;
+            return Math.Round(result);
+        }
+
+        /// <summary>
         /// Gets the Pochhammer symbol (rising factorial) (a)_n = Gamma(a+n)/Gamma(a).
         /// </summary>
         public static double Pochhammer(double a, int n)

@@ -15,10 +15,16 @@ namespace Extreme.Statistics.Distributions
         public abstract double Variance { get; }
 
         /// <summary>Gets the skewness of the distribution.</summary>
-        public abstract double Skewness { get; }
+        public virtual double Skewness
+        {
+            get { throw new NotSupportedException(); }
+        }
 
-        /// <summary>Gets the kurtosis of the distribution.</summary>
-        public abstract double Kurtosis { get; }
+        /// <summary>Gets the (excess) kurtosis of the distribution.</summary>
+        public virtual double Kurtosis
+        {
+            get { throw new NotSupportedException(); }
+        }
 
         /// <summary>Gets the standard deviation of the distribution.</summary>
         public virtual double StandardDeviation
@@ -37,6 +43,12 @@ namespace Extreme.Statistics.Distributions
 
         /// <summary>Gets the probability that a value is at most <paramref name="x"/>.</summary>
         public abstract double DistributionFunction(double x);
+
+        /// <summary>Gets the probability that a value is greater than <paramref name="x"/>.</summary>
+        public virtual double SurvivorDistributionFunction(double x)
+        {
+            return 1.0 - DistributionFunction(x);
+        }
 
         /// <summary>Gets a random value from the distribution (by inverting the distribution function).</summary>
         public virtual double Sample(Random random)

@@ -194,7 +194,7 @@ namespace Extreme.Statistics.Tests
         protected override double CalculateStatistic()
         {
             // The sample must be checked before its mean and standard deviation are read.
-            if (Object.ReferenceEquals(Sample, null)) GlobalMembers.ThrowOnMissingSample();
+            if (Object.ReferenceEquals(Sample, null)) ThrowHelper.ThrowNoSample();
             if (Double.IsNaN(mean)) mean = Sample.Mean;
             if (Double.IsNaN(standardDeviation))
                 standardDeviation = Sample.StandardDeviation;

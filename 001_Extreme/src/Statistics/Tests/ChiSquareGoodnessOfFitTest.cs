@@ -129,7 +129,7 @@ namespace Extreme.Statistics.Tests
             // the sample.
             if (null == actualHistogram)
             {
-                if (Object.ReferenceEquals(Sample, null)) GlobalMembers.ThrowOnMissingSample();
+                if (Object.ReferenceEquals(Sample, null)) ThrowHelper.ThrowNoSample();
 
                 if (null == expectedHistogram)
                 {

@@ -131,7 +131,7 @@ namespace Extreme.Statistics.Tests
             {
                 // Setting these values is refused while a sample supplies them, because
                 // CalculateStatistic would overwrite them anyway.
-                if (!object.ReferenceEquals(Sample1, null)) { throw ReadOnlyPropertyException("NumeratorVariance"); }
+                if (!object.ReferenceEquals(Sample1, null)) { throw NotSettableDueToSample("NumeratorVariance"); }
                 if (value < 0) { throw new ArgumentOutOfRangeException("value"); }
                 numeratorVariance = value;
             }
@@ -146,7 +146,7 @@ namespace Extreme.Statistics.Tests
             get { return denominatorVariance; }
             set
             {
-                if (!object.ReferenceEquals(Sample2, null)) { throw ReadOnlyPropertyException("DenominatorVariance"); }
+                if (!object.ReferenceEquals(Sample2, null)) { throw NotSettableDueToSample("DenominatorVariance"); }
                 if (value < 0) { throw new ArgumentOutOfRangeException("value"); }
                 denominatorVariance = value;
             }
@@ -161,7 +161,7 @@ namespace Extreme.Statistics.Tests
             get { return numeratorDegreesOfFreedom; }
             set
             {
-                if (!object.ReferenceEquals(Sample1, null)) { throw ReadOnlyPropertyException("NumeratorDegreesOfFreedom"); }
+                if (!object.ReferenceEquals(Sample1, null)) { throw NotSettableDueToSample("NumeratorDegreesOfFreedom"); }
                 if (value < 1) { throw new ArgumentOutOfRangeException("value"); }
                 numeratorDegreesOfFreedom = value;
             }
@@ -176,19 +176,19 @@ namespace Extreme.Statistics.Tests
             get { return denominatorDegreesOfFreedom; }
             set
             {
-                if (!object.ReferenceEquals(Sample2, null)) { throw ReadOnlyPropertyException("DenominatorDegreesOfFreedom"); }
+                if (!object.ReferenceEquals(Sample2, null)) { throw NotSettableDueToSample("DenominatorDegreesOfFreedom"); }
                 if (value < 1) { throw new ArgumentOutOfRangeException("value"); }
                 denominatorDegreesOfFreedom = value;
             }
         }
 
         /// <summary>
-        /// CheckCalculated runs first so that the degrees of freedom printed are those used by the
+        /// EnsureHasBeenRun runs first so that the degrees of freedom printed are those used by the
         /// last calculation.
         /// </summary>
         public override string Summarize(Extreme.Mathematics.SummaryOptions options)
         {
-            CheckCalculated();
+            EnsureHasBeenRun();
 
             StringBuilder builder = new StringBuilder();
             // Each parameter line is written ahead of the common F-test summary.

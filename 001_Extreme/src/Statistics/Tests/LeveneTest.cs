@@ -198,7 +198,7 @@ namespace Extreme.Statistics.Tests
         /// <returns>A <see cref="System.String"/> value.</returns>
         public override string Summarize(Extreme.Mathematics.SummaryOptions options)
         {
-            CheckCalculated();
+            EnsureHasBeenRun();
 
             StringBuilder builder = new StringBuilder();
             builder.Append(string.Format(StringResources.GetString("statNumeratorDegreesOfFreedomParameter"), this.NumeratorDegreesOfFreedom));

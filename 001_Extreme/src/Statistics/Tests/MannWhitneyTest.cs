@@ -13,7 +13,7 @@ namespace Extreme.Statistics.Tests
     {
         /// <summary>
         /// Sizes of the two groups, filled in by CalculateStatistic. It is read only after
-        /// EnsureCompleted.
+        /// EnsureHasBeenRun.
         /// </summary>
         private int[] groupSamples;
 
@@ -189,7 +189,7 @@ namespace Extreme.Statistics.Tests
         /// </summary>
         public double GetMeanRank(int groupIndex)
         {
-            EnsureCompleted();
+            EnsureHasBeenRun();
             if (groupIndex < 0 || groupIndex >= groupSamples.Length)
                 throw new ArgumentOutOfRangeException("groupIndex");
             // Example: ranks {1, 3, 4} in group 0 give a sum of 8 over 3 values, so the mean rank
@@ -203,7 +203,7 @@ namespace Extreme.Statistics.Tests
         /// </summary>
         public double GetSumOfRanks(int groupIndex)
         {
-            EnsureCompleted();
+            EnsureHasBeenRun();
             if (groupIndex < 0 || groupIndex >= groupSamples.Length)
                 throw new ArgumentOutOfRangeException("groupIndex");
             return rankSums[groupIndex];
@@ -216,7 +216,7 @@ namespace Extreme.Statistics.Tests
         /// <returns>The sample size of the specified group.</returns>
         public int GetCount(int groupIndex)
         {
-            EnsureCompleted();
+            EnsureHasBeenRun();
             if (groupIndex < 0 || groupIndex >= groupSamples.Length)
                 throw new ArgumentOutOfRangeException("groupIndex");
             return groupSamples[groupIndex];

@@ -148,7 +148,7 @@ namespace Extreme.Statistics.Tests
             get { return Sample == null ? sampleVariance : Sample.Variance; }
             set
             {
-                if (!object.ReferenceEquals(Sample, null)) { throw ReadOnlyPropertyException("SampleVariance"); }
+                if (!object.ReferenceEquals(Sample, null)) { throw NotSettableDueToSample("SampleVariance"); }
                 if (value < 0) { throw new ArgumentOutOfRangeException("value"); }
                 sampleVariance = value;
             }
@@ -164,7 +164,7 @@ namespace Extreme.Statistics.Tests
             set
             {
                 // The sample size cannot be set while a sample defines it.
-                if (!object.ReferenceEquals(Sample, null)) { throw ReadOnlyPropertyException("SampleSize"); }
+                if (!object.ReferenceEquals(Sample, null)) { throw NotSettableDueToSample("SampleSize"); }
                 if (value < 1) { throw new ArgumentOutOfRangeException("value"); }
                 sampleSize = value;
             }
@@ -172,7 +172,7 @@ namespace Extreme.Statistics.Tests
 
         public virtual string Summarize(Extreme.Mathematics.SummaryOptions options)
         {
-            CheckCalculated();
+            EnsureHasBeenRun();
 
             StringBuilder builder = new StringBuilder();
             builder.Append(string.Format(StringResources.GetString("statDegreesOfFreedomParameter"), this.DegreesOfFreedom));

@@ -155,8 +155,8 @@ namespace Extreme.Statistics.Tests
             {
                 // Unfortunately, we must assume that the user is changing the
                 // hypothesized mean and hence we must recalculate everything.
-                ClearData();
-                // The value is assigned after ClearData, so the cleared state cannot discard the
+                Reset();
+                // The value is assigned after Reset, so the cleared state cannot discard the
                 // new hypothesized mean.
                 mean = value;
             }
@@ -228,12 +228,12 @@ namespace Extreme.Statistics.Tests
         /// <returns>A string representation of the summary.</returns>
         public override string Summarize(SummaryOptions options)
         {
-            this.VerifyPerformed();
+            this.EnsureHasBeenRun();
             // The symbol depends only on whether the hypothesized mean is zero.
             string muSymbol = mean == 0 ? "t" : "μ";
             string s = $"Mean value: {SampleMean}";
             // The cast holds because CalculateStatistic always assigns a StudentTDistribution, and
-            // VerifyPerformed guarantees that it has run.
+            // EnsureHasBeenRun guarantees that it has run.
             s += $"Degrees of freedom: {((StudentTDistribution)Distribution).DegreesOfFreedom}";
             s += GetSummaryBase("t", muSymbol, mean, options);
             return s;

@@ -221,7 +221,7 @@ namespace Extreme.Statistics.Tests
         /// <returns>A string representation of the summary.</returns>
         public override string Summarize(SummaryOptions options)
         {
-            this.VerifyPerformed();
+            this.EnsureHasBeenRun();
             string s = $"Number of observations: {SampleSize}";
             s += $"Sample mean = {SampleMean}";
             s += GetSummaryBase("z", "μ", populationMean, options);

@@ -186,7 +186,7 @@ namespace Extreme.Statistics.Tests
                 // A changed assumption alters both the degrees of freedom and the standard error,
                 // so earlier results are discarded. Setting the same value keeps them.
                 if (varianceAssumption != value)
-                    ClearData();
+                    Reset();
                 varianceAssumption = value;
             }
         }
@@ -407,10 +407,10 @@ namespace Extreme.Statistics.Tests
         /// <returns>A string representation of the summary.</returns>
         public override string Summarize(SummaryOptions options)
         {
-            this.VerifyPerformed();
+            this.EnsureHasBeenRun();
             string s = string.Empty;
             // Sample1 is not null in paired mode, because CalculateStatistic rejects paired data
-            // without samples and VerifyPerformed ensures it has run.
+            // without samples and EnsureHasBeenRun ensures it has run.
             s += pairing == SamplePairing.Paired ?
                 $"Number of samples: {Sample1.Length}" :
                 $"Number of samples: {Count1}, {Count2}";
