@@ -31,6 +31,9 @@ public class StatisticalDistributionTests
         Assert.Equal(-2 * Math.Sqrt(Math.PI), Special.Gamma(-0.5), 12);
         Assert.Equal(-0.5772156649015329, Special.Digamma(1), 12);
         Assert.Equal(0.8427007929497149, Special.Erf(1), 12);
+        // Gamma(-1, 1) = e^-1 - E1(1), through the recurrence down from Gamma(0, 1) = E1(1).
+        Assert.Equal(0.36787944117144233 - 0.21938393439552062, Special.IncompleteGamma(-1, 1), 12);
+        Assert.Equal(252.0, Special.Combinations(10, 5));
     }
 
     [Fact]

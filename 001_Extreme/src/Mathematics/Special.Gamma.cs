@@ -93,14 +93,99 @@ namespace Extreme.Mathematics
         }
 
         /// <summary>
-        /// Gets the Pochhammer symbol (rising factorial) (a)_n = Gamma(a+n)/Gamma(a).
+        /// Gets the Pochhammer symbol (rising factorial) (a)_x = Gamma(a+x)/Gamma(a).
         /// </summary>
-        public static double Pochhammer(double a, int n)
+        public static double Pochhammer(double a, double x)
         {
-            double result = 1.0;
-            for (int i = 0; i < n; i++)
-                result *= a + i;
-            return result;
+            if (x == 0) return 1.0;
+            if (x > 0 && x == Math.Floor(x) && x < 1000)
+            {
+                double product = 1.0;
+                for (int i = 0; i < x; i++)
+                    product *= a + i;
+                return product;
+            }
+            double ax = a + x;
+            // 1/Gamma vanishes at the nonpositive integers.
+            if (ax <= 0 && ax == Math.Floor(ax)) return a <= 0 && a == Math.Floor(a) ? PochhammerOfPoles(a, x) : 0.0;
+            if (a <= 0 && a == Math.Floor(a)) return Double.PositiveInfinity;
+            double sign = GammaSign(ax) * GammaSign(a);
+            return sign * Math.Exp(LogGamma(ax) - LogGamma(a));
+        }
+
+        // (a)_x when both a and a+x are nonpositive integers, as the limit
+        // Gamma(-m+e)/Gamma(-n+e) -> (-1)^(n-m) n!/m! as e -> 0 (a = -n, a+x = -m).
+        private static double PochhammerOfPoles(double a, double x)
+        {
+            int n = (int)-a, m = (int)-(a + x);
+            double sign = ((n - m) % 2 == 0) ? 1.0 : -1.0;
+            return sign * Math.Exp(LogGamma(n + 1) - LogGamma(m + 1));
+        }
+
+        private static double GammaSign(double x)
+        {
+            if (x > 0) return 1.0;
+            return ((int)Math.Floor(x) % 2 == 0) ? 1.0 : -1.0;
+        }
+
+        /// <summary>
+        /// Gets ((a)_x - 1) / x, accurate for small x, where it tends to the digamma function of a.
+        /// </summary>
+        public static double Pochhammer1(double a, double x)
+        {
+            if (x == 0) return Digamma(a);
+            if (a > 0 && a + x > 0)
+                return Elementary.ExpMinus1(LogGamma(a + x) - LogGamma(a)) / x;
+            return (Pochhammer(a, x) - 1.0) / x;
+        }
+
+        /// <summary>
+        /// Gets the upper incomplete gamma function Gamma(a, x), the integral of t^(a-1) e^-t from x
+        /// to infinity, for x &gt; 0 and any real a.
+        /// </summary>
+        public static double IncompleteGamma(double a, double x)
+        {
+            if (Double.IsNaN(a) || Double.IsNaN(x)) return Double.NaN;
+            if (x < 0) return Double.NaN;
+            if (a > 0)
+                return x == 0 ? Gamma(a) : Math.Exp(LogGamma(a)) * RegularizedGammaQ(a, x);
+            if (x == 0) return Double.PositiveInfinity;
+            // Gamma(a, x) = (Gamma(a+1, x) - x^a e^-x) / a, from the first order at or above zero.
+            double top = a - Math.Floor(a);
+            double value = top == 0 ? ExponentialIntegralE1(x) : Math.Exp(LogGamma(top)) * RegularizedGammaQ(top, x);
+            for (double order = top - 1; order >= a - 0.5; order -= 1)
+                value = (value - Math.Exp(order * Math.Log(x) - x)) / order;
+            return value;
+        }
+
+        // E1(x) = Gamma(0, x): the power series below 1, a continued fraction above.
+        private static double ExponentialIntegralE1(double x)
+        {
+            if (x < 1.0)
+            {
+                double sum = 0.0, term = 1.0;
+                for (int k = 1; k < 200; k++)
+                {
+                    term *= -x / k;
+                    double add = term / k;
+                    sum += add;
+                    if (Math.Abs(add) < 1e-17 * Math.Abs(sum)) break;
+                }
+                return -0.5772156649015329 - Math.Log(x) - sum;
+            }
+            const double tiny = 1e-300;
+            double b = x + 1.0, c = 1.0 / tiny, d = 1.0 / b, h = d;
+            for (int i = 1; i < 1000; i++)
+            {
+                double an = -(double)i * i;
+                b += 2.0;
+                d = 1.0 / (an * d + b);
+                c = b + an / c;
+                double delta = c * d;
+                h *= delta;
+                if (Math.Abs(delta - 1.0) < 1e-16) break;
+            }
+            return h * Math.Exp(-x);
         }
 
         /// <summary>
@@ -213,6 +298,37 @@ namespace Extreme.Mathematics
                 if (Math.Abs(delta - 1.0) < 1e-16) break;
             }
             return h;
+        }
+
+        /// <summary>
+        /// The asymptotic series U(a,b,x) ~ x^-a sum (a)_n (a-b+1)_n / n! (-1/x)^n for large x.
+        /// Returns false when the terms start to grow before they fall below the precision
+        /// (the series terminates, and is exact, when a or a-b+1 is a nonpositive integer).
+        /// </summary>
+        private static bool UAsymptoticForLargeArguments(double a, double b, double x, out double result)
+        {
+            result = Double.NaN;
+            if (!(x > 0)) return false;
+            double c = a - b + 1;
+            double term = 1.0, sum = 1.0;
+            for (int n = 0; n < 1000; n++)
+            {
+                double next = term * (a + n) * (c + n) / ((n + 1) * -x);
+                if (next == 0.0)
+                {
+                    result = sum * Math.Pow(x, -a);
+                    return true;
+                }
+                if (Math.Abs(next) > Math.Abs(term)) return false;
+                term = next;
+                sum += term;
+                if (Math.Abs(term) < 1.1102230246251565e-16 * Math.Abs(sum))
+                {
+                    result = sum * Math.Pow(x, -a);
+                    return true;
+                }
+            }
+            return false;
         }
 
         /// <summary>

@@ -250,7 +250,7 @@ namespace Extreme.Mathematics {
 
 			if (UAsymptoticForLargeArguments(a, b, x, out result)) return result;
 
-			if (useSeries && HypergeometricUSeries(a, b, x, out result)) return result;
+			if (useSeries && HypergeometricUAscendingSeries(a, b, x, out result)) return result;
 			if (Kummer_ySmallPositiveInteger(a, b, x, out result)) return result;
 
 			// Last resort: the return value is ignored because this method always reports success.
