@@ -72,17 +72,8 @@ Friend Module HypothesisMath
 
         Select Case options.TailType
 
-            ' Tail 1 takes power as the CDF at zValue, while tail 2 takes beta as that CDF.
+            ' The CDF at zValue is the acceptance probability: beta in tail 1, power in tail 2.
             Case 1
-                zValue = ((criticalValue - (meanA - meanB)) / standardError) + noncentrality
-                If options.UseNormal <> 0 Then
-                    power = DistributionFunctions.NormalCdf(zValue)
-                Else
-                    power = DistributionFunctions.NoncentralTCdf(zValue, degreesOfFreedom, noncentrality)
-                End If
-                beta = 1.0# - power
-
-            Case 2
                 zValue = ((criticalValue - (meanA - meanB)) / standardError) + noncentrality
                 If options.UseNormal <> 0 Then
                     beta = DistributionFunctions.NormalCdf(zValue)
@@ -90,6 +81,15 @@ Friend Module HypothesisMath
                     beta = DistributionFunctions.NoncentralTCdf(zValue, degreesOfFreedom, noncentrality)
                 End If
                 power = 1.0# - beta
+
+            Case 2
+                zValue = ((criticalValue - (meanA - meanB)) / standardError) + noncentrality
+                If options.UseNormal <> 0 Then
+                    power = DistributionFunctions.NormalCdf(zValue)
+                Else
+                    power = DistributionFunctions.NoncentralTCdf(zValue, degreesOfFreedom, noncentrality)
+                End If
+                beta = 1.0# - power
 
             Case Else
                 upperZ = (upperBound - (meanA - meanB)) / standardError + noncentrality
@@ -105,8 +105,8 @@ Friend Module HypothesisMath
                     cdfLower = DistributionFunctions.NoncentralTCdf(lowerZ, degreesOfFreedom, noncentrality)
                     cdfUpper = DistributionFunctions.NoncentralTCdf(upperZ, degreesOfFreedom, noncentrality)
                 End If
-                power = cdfUpper - cdfLower
-                beta = 1.0# - power
+                beta = cdfUpper - cdfLower
+                power = 1.0# - beta
 
         End Select
 
