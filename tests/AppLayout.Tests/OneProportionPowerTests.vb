@@ -35,7 +35,7 @@ Public Class OneProportionPowerTests
     End Sub
 
     <Fact>
-    Public Sub TwoSidedExactTestRejectsBothTails()
+    Public Sub LowerAndTwoSidedExactTestsRejectTheirTails()
         Dim r As PassTypes.PASSProp1aType = Run(_AltHypo.TwoSided)
         ' P(X <= 1 | 0.5) = 11/1024 <= 0.025 < P(X <= 2 | 0.5): reject 0, 1 and 9, 10.
         Assert.Equal(1.0, r.R01)
@@ -43,5 +43,10 @@ Public Class OneProportionPowerTests
         Assert.Equal(22.0 / 1024, r.ActAlpha, 7)
         Dim lower As Double = 0.2 ^ 10 + 10 * 0.8 * 0.2 ^ 9
         Assert.Equal(lower + 10 * 0.8 ^ 9 * 0.2 + 0.8 ^ 10, r.PowerTrial, 7)
+        ' Lower tail at alpha 0.05: reject 0 and 1 (P(X <= 2 | 0.5) = 56/1024 is too much).
+        r = Run(_AltHypo.OneSidedLeft)
+        Assert.Equal(1.0, r.R0)
+        Assert.Equal(11.0 / 1024, r.ActAlpha, 7)
+        Assert.Equal(lower, r.PowerTrial, 12)
     End Sub
 End Class
