@@ -153,7 +153,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 coreOperations.TriangularSolve(storageTriangle, trans, diag, n, nrhs, a, b, out info);
             }
             else
-                LapackRoutines.Dtrtrs(storageTriangle, trans, diag, n, nrhs, a, b, out info);
+                RQ.Dtrtrs(storageTriangle, trans, diag, n, nrhs, a, b, out info);
         }
 
         public override void TriangularEstimateCondition(
@@ -170,7 +170,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 RealVector work = new RealVector(3 * n);
                 IntVector iwork = new IntVector(n);
 
-                LapackRoutines.Dtrcon(norm, storageTriangle, diag, n, a,
+                RQ.Dtrcon(norm, storageTriangle, diag, n, a,
                     out rcond, work, iwork, out info);
             }
         }
@@ -190,7 +190,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 RealVector work = new RealVector(3 * n);
                 IntVector iwork = new IntVector(n);
 
-                LapackRoutines.Dpocon(storageTriangle, n, a, anorm, out rcond, work, iwork, out info);
+                RQ.Dpocon(storageTriangle, n, a, anorm, out rcond, work, iwork, out info);
             }
         }
 
@@ -210,7 +210,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             }
             else
             {
-                LapackRoutines.Dpotrf(storageTriangle, n, a, out info);
+                RQ.Dpotrf(storageTriangle, n, a, out info);
             }
         }
 
@@ -222,7 +222,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 coreOperations.CholeskyInvert(storageTriangle, n, a, out info);
             }
             else
-                LapackRoutines.Dpotri(storageTriangle, n, a, out info);
+                RQ.Dpotri(storageTriangle, n, a, out info);
         }
 
         public override void CholeskySolve(
@@ -233,7 +233,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 coreOperations.CholeskySolve(storageTriangle, n, nrhs, a, b, out info);
             }
             else
-                LapackRoutines.Dpotrs(storageTriangle, n, nrhs, a, b, out info);
+                RQ.Dpotrs(storageTriangle, n, nrhs, a, b, out info);
         }
         #endregion
 
@@ -258,11 +258,11 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 int lwork = -1;
                 // Workspace query: lwork -1 returns the optimal length in query[0] without
                 // computing.
-                LapackRoutines.Dgesdd(jobz, m, n, a, s, u, vt, query, -1, iwork, out info);
+                RQ.Dgesdd(jobz, m, n, a, s, u, vt, query, -1, iwork, out info);
                 lwork = (int)query[0];
 
                 query = new RealVector(lwork);
-                LapackRoutines.Dgesdd(jobz, m, n, a, s, u, vt, query, lwork, iwork, out info);
+                RQ.Dgesdd(jobz, m, n, a, s, u, vt, query, lwork, iwork, out info);
             }
         }
         #endregion
@@ -325,7 +325,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                     storageTriangle, trans, diag, n, kd, nrhs, ab, b, out info);
             }
             else
-                LapackRoutines.Dtbtrs(storageTriangle, trans, diag, n, kd, nrhs, ab, b, out info);
+                RQ.Dtbtrs(storageTriangle, trans, diag, n, kd, nrhs, ab, b, out info);
         }
         #endregion
 
@@ -339,7 +339,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 coreOperations.BandCholeskyDecompose(storageTriangle, n, kd, ab, out info);
             }
             else
-                LapackRoutines.Dpbtrf(storageTriangle, n, kd, ab, out info);
+                RQ.Dpbtrf(storageTriangle, n, kd, ab, out info);
         }
 
         public override void BandCholeskySolve(
@@ -350,7 +350,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 coreOperations.BandCholeskySolve(storageTriangle, n, kd, nrhs, ab, b, out info);
             }
             else
-                LapackRoutines.Dpbtrs(storageTriangle, n, kd, nrhs, ab, b, out info);
+                RQ.Dpbtrs(storageTriangle, n, kd, nrhs, ab, b, out info);
         }
 
         public override void BandCholeskyEstimateCondition(
@@ -367,7 +367,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 RealVector work = new RealVector(3 * n);
                 IntVector iwork = new IntVector(n);
 
-                LapackRoutines.Dpbcon(storageTriangle, n, kd, ab, aNorm, out rcond, work, iwork, out info);
+                RQ.Dpbcon(storageTriangle, n, kd, ab, aNorm, out rcond, work, iwork, out info);
             }
         }
         #endregion

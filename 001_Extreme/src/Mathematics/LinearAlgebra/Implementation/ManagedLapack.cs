@@ -225,7 +225,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             int lwork = -1;
             // Passing lwork -1 makes the routine write the optimal workspace length into query[0]
             // and do no factorization.
-            LapackRoutines.Zgesdd(jobz, m, n, a, s, u, vt, query, -1, rwork, iwork, out info);
+            RQ.Zgesdd(jobz, m, n, a, s, u, vt, query, -1, rwork, iwork, out info);
             // The optimal length comes back as a complex number and is read through its conversion
             // to double.
             lwork = (int)(double)query[0];
@@ -233,7 +233,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             // The second call must use the same rwork and iwork as the query, because the query
             // result assumes those sizes.
             query = new ComplexVector(lwork);
-            LapackRoutines.Zgesdd(jobz, m, n, a, s, u, vt, query, lwork, rwork, iwork, out info);
+            RQ.Zgesdd(jobz, m, n, a, s, u, vt, query, lwork, rwork, iwork, out info);
         }
         #endregion
 
@@ -278,12 +278,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             RealVector rwork = new RealVector(2 * n);
 
             // Query optimal workspace size
-            LapackRoutines.Zgeev(jobvl, jobvr, n, a, w, vl, vr, work, -1, rwork, out info);
+            RQ.Zgeev(jobvl, jobvr, n, a, w, vl, vr, work, -1, rwork, out info);
 
             // Extract result
             int lwork = (int)work[0].Re;
             work = new ComplexVector(lwork);
-            LapackRoutines.Zgeev(jobvl, jobvr, n, a, w, vl, vr, work, lwork, rwork, out info);
+            RQ.Zgeev(jobvl, jobvr, n, a, w, vl, vr, work, lwork, rwork, out info);
         }
         #endregion
 

@@ -1,0 +1,261 @@
+namespace Extreme
+{
+    using System;
+    using Extreme.Collections;
+    using Extreme.Mathematics;
+    using Extreme.Mathematics.Implementation;
+
+    /// <summary>
+    /// The triangular and Cholesky solvers for double that ManagedLapack calls by their LAPACK
+    /// names (DTRTRS, DTBTRS, DPOTRF, DPOTRS, DPBTRS).
+    /// </summary>
+    internal partial class RQ
+    {
+        /// <summary>
+        /// DTRTRS solves a triangular system A*X = B or A'*X = B. A singular A (a zero on the
+        /// diagonal of a non-unit triangle) gives info = the one-based index of that diagonal
+        /// element, and B is left as given.
+        /// </summary>
+        public static void Dtrtrs(MatrixTriangle uplo, TransposeOperation trans, MatrixDiagonal diag,
+            int n, int nrhs, Array2D<double> a, Array2D<double> b, out int info)
+        {
+            LinearAlgebraOperations<double, DoubleComplex> ops = Extreme.Mathematics.CoreImplementations.LinearAlgebra;
+            info = 0;
+            if (n < 0) info = -4;
+            else if (nrhs < 0) info = -5;
+            else if (a.LeadingDimension < Math.Max(1, n)) info = -7;
+            else if (b.LeadingDimension < Math.Max(1, n)) info = -9;
+            if (info != 0)
+            {
+                ops.XERBLA("DTRTRS", -info);
+                return;
+            }
+            if (n == 0) return;
+            if (diag == MatrixDiagonal.NonUnitDiagonal)
+            {
+                for (int i = 0; i < n; i++)
+                {
+                    if (a[i, i] == 0.0)
+                    {
+                        info = i + 1;
+                        return;
+                    }
+                }
+            }
+            ops.TriangularSolveInPlace(MatrixOperationSide.Left, uplo, trans, diag, n, nrhs, 1.0, a, b);
+        }
+
+        /// <summary>
+        /// DTBTRS solves a triangular system with a band matrix of kd super- or subdiagonals,
+        /// stored in kd+1 rows (the diagonal in row kd for Upper, row 0 for Lower).
+        /// </summary>
+        public static void Dtbtrs(MatrixTriangle uplo, TransposeOperation trans, MatrixDiagonal diag,
+            int n, int kd, int nrhs, Array2D<double> ab, Array2D<double> b, out int info)
+        {
+            LinearAlgebraOperations<double, DoubleComplex> ops = Extreme.Mathematics.CoreImplementations.LinearAlgebra;
+            bool upper = uplo == MatrixTriangle.Upper;
+            info = 0;
+            if (n < 0) info = -4;
+            else if (kd < 0) info = -5;
+            else if (nrhs < 0) info = -6;
+            else if (ab.LeadingDimension < kd + 1) info = -8;
+            else if (b.LeadingDimension < Math.Max(1, n)) info = -10;
+            if (info != 0)
+            {
+                ops.XERBLA("DTBTRS", -info);
+                return;
+            }
+            if (n == 0) return;
+            if (diag == MatrixDiagonal.NonUnitDiagonal)
+            {
+                int diagonalRow = upper ? kd : 0;
+                for (int i = 0; i < n; i++)
+                {
+                    if (ab[diagonalRow, i] == 0.0)
+                    {
+                        info = i + 1;
+                        return;
+                    }
+                }
+            }
+            for (int j = 0; j < nrhs; j++)
+                ops.BandTriangularSolveInPlace(uplo, trans, diag, n, kd, ab, b.Column(j));
+        }
+
+        /// <summary>
+        /// DPOTRF computes the Cholesky factorization A = U'*U or A = L*L' of a symmetric
+        /// positive definite matrix, blocked with the block size from the tuning query. info > 0
+        /// is the order of the first leading minor that is not positive definite.
+        /// </summary>
+        public static void Dpotrf(MatrixTriangle uplo, int n, Array2D<double> a, out int info)
+        {
+            LinearAlgebraOperations<double, DoubleComplex> ops = Extreme.Mathematics.CoreImplementations.LinearAlgebra;
+            bool upper = uplo == MatrixTriangle.Upper;
+            info = 0;
+            if (n < 0) info = -2;
+            else if (a.LeadingDimension < Math.Max(1, n)) info = -4;
+            if (info != 0)
+            {
+                ops.XERBLA("DPOTRF", -info);
+                return;
+            }
+            if (n == 0) return;
+            int nb = Z(1, "DPOTRF", upper ? "U" : "L", n, -1, -1, -1);
+            if (nb <= 1 || nb >= n)
+            {
+                Dpotf2(uplo, n, a, out info);
+                return;
+            }
+            for (int j = 0; j < n; j += nb)
+            {
+                int jb = Math.Min(nb, n - j);
+                if (upper)
+                {
+                    // Update and factor the diagonal block, then form the block row of U.
+                    ops.SymmetricRankUpdate(MatrixTriangle.Upper, TransposeOperation.Transpose, jb, j, -1.0, a.From(0, j), 1.0, a.From(j, j));
+                    Dpotf2(MatrixTriangle.Upper, jb, a.From(j, j), out info);
+                    if (info != 0)
+                    {
+                        info += j;
+                        return;
+                    }
+                    if (j + jb < n)
+                    {
+                        ops.MultiplyAndAddInPlace(TransposeOperation.Transpose, TransposeOperation.None, jb, n - j - jb, j, -1.0, a.From(0, j), a.From(0, j + jb), 1.0, a.From(j, j + jb));
+                        ops.TriangularSolveInPlace(MatrixOperationSide.Left, MatrixTriangle.Upper, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, jb, n - j - jb, 1.0, a.From(j, j), a.From(j, j + jb));
+                    }
+                }
+                else
+                {
+                    // Update and factor the diagonal block, then form the block column of L.
+                    ops.SymmetricRankUpdate(MatrixTriangle.Lower, TransposeOperation.None, jb, j, -1.0, a.From(j, 0), 1.0, a.From(j, j));
+                    Dpotf2(MatrixTriangle.Lower, jb, a.From(j, j), out info);
+                    if (info != 0)
+                    {
+                        info += j;
+                        return;
+                    }
+                    if (j + jb < n)
+                    {
+                        ops.MultiplyAndAddInPlace(TransposeOperation.None, TransposeOperation.Transpose, n - j - jb, jb, j, -1.0, a.From(j + jb, 0), a.From(j, 0), 1.0, a.From(j + jb, j));
+                        ops.TriangularSolveInPlace(MatrixOperationSide.Right, MatrixTriangle.Lower, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, n - j - jb, jb, 1.0, a.From(j, j), a.From(j + jb, j));
+                    }
+                }
+            }
+        }
+
+        /// <summary>
+        /// DPOTF2 is the unblocked Cholesky factorization that DPOTRF uses for each diagonal
+        /// block. A non-positive (or NaN) pivot stops it with info = its one-based column.
+        /// </summary>
+        public static void Dpotf2(MatrixTriangle uplo, int n, Array2D<double> a, out int info)
+        {
+            LinearAlgebraOperations<double, DoubleComplex> ops = Extreme.Mathematics.CoreImplementations.LinearAlgebra;
+            bool upper = uplo == MatrixTriangle.Upper;
+            info = 0;
+            if (n < 0) info = -2;
+            else if (a.LeadingDimension < Math.Max(1, n)) info = -4;
+            if (info != 0)
+            {
+                ops.XERBLA("DPOTF2", -info);
+                return;
+            }
+            for (int j = 0; j < n; j++)
+            {
+                double ajj;
+                if (upper)
+                    ajj = a[j, j] - ops.DotProduct(j, a.ColumnFrom(0, j), a.ColumnFrom(0, j));
+                else
+                    ajj = a[j, j] - ops.DotProduct(j, a.RowFrom(j, 0), a.RowFrom(j, 0));
+                if (ajj <= 0.0 || double.IsNaN(ajj))
+                {
+                    a[j, j] = ajj;
+                    info = j + 1;
+                    return;
+                }
+                ajj = Math.Sqrt(ajj);
+                a[j, j] = ajj;
+                if (j + 1 < n)
+                {
+                    if (upper)
+                    {
+                        // Row j of U right of the diagonal.
+                        ops.MultiplyAndAddInPlace(TransposeOperation.Transpose, j, n - j - 1, -1.0, a.From(0, j + 1), a.ColumnFrom(0, j), 1.0, a.RowFrom(j, j + 1));
+                        ops.MultiplyInPlace(n - j - 1, 1.0 / ajj, a.RowFrom(j, j + 1));
+                    }
+                    else
+                    {
+                        // Column j of L below the diagonal.
+                        ops.MultiplyAndAddInPlace(TransposeOperation.None, n - j - 1, j, -1.0, a.From(j + 1, 0), a.RowFrom(j, 0), 1.0, a.ColumnFrom(j + 1, j));
+                        ops.MultiplyInPlace(n - j - 1, 1.0 / ajj, a.ColumnFrom(j + 1, j));
+                    }
+                }
+            }
+        }
+
+        /// <summary>
+        /// DPOTRS solves A*X = B with the Cholesky factor that DPOTRF computed.
+        /// </summary>
+        public static void Dpotrs(MatrixTriangle uplo, int n, int nrhs, Array2D<double> a, Array2D<double> b, out int info)
+        {
+            LinearAlgebraOperations<double, DoubleComplex> ops = Extreme.Mathematics.CoreImplementations.LinearAlgebra;
+            info = 0;
+            if (n < 0) info = -2;
+            else if (nrhs < 0) info = -3;
+            else if (a.LeadingDimension < Math.Max(1, n)) info = -5;
+            else if (b.LeadingDimension < Math.Max(1, n)) info = -7;
+            if (info != 0)
+            {
+                ops.XERBLA("DPOTRS", -info);
+                return;
+            }
+            if (n == 0 || nrhs == 0) return;
+            if (uplo == MatrixTriangle.Upper)
+            {
+                // U'*U*X = B: solve U'*Y = B, then U*X = Y.
+                ops.TriangularSolveInPlace(MatrixOperationSide.Left, MatrixTriangle.Upper, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, n, nrhs, 1.0, a, b);
+                ops.TriangularSolveInPlace(MatrixOperationSide.Left, MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, n, nrhs, 1.0, a, b);
+            }
+            else
+            {
+                // L*L'*X = B: solve L*Y = B, then L'*X = Y.
+                ops.TriangularSolveInPlace(MatrixOperationSide.Left, MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, n, nrhs, 1.0, a, b);
+                ops.TriangularSolveInPlace(MatrixOperationSide.Left, MatrixTriangle.Lower, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, n, nrhs, 1.0, a, b);
+            }
+        }
+
+        /// <summary>
+        /// DPBTRS solves A*X = B for a symmetric positive definite band matrix with the Cholesky
+        /// factor that DPBTRF computed, one right-hand side at a time.
+        /// </summary>
+        public static void Dpbtrs(MatrixTriangle uplo, int n, int kd, int nrhs, Array2D<double> ab, Array2D<double> b, out int info)
+        {
+            LinearAlgebraOperations<double, DoubleComplex> ops = Extreme.Mathematics.CoreImplementations.LinearAlgebra;
+            info = 0;
+            if (n < 0) info = -2;
+            else if (kd < 0) info = -3;
+            else if (nrhs < 0) info = -4;
+            else if (ab.LeadingDimension < kd + 1) info = -6;
+            else if (b.LeadingDimension < Math.Max(1, n)) info = -8;
+            if (info != 0)
+            {
+                ops.XERBLA("DPBTRS", -info);
+                return;
+            }
+            if (n == 0 || nrhs == 0) return;
+            for (int j = 0; j < nrhs; j++)
+            {
+                if (uplo == MatrixTriangle.Upper)
+                {
+                    ops.BandTriangularSolveInPlace(MatrixTriangle.Upper, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, n, kd, ab, b.Column(j));
+                    ops.BandTriangularSolveInPlace(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, n, kd, ab, b.Column(j));
+                }
+                else
+                {
+                    ops.BandTriangularSolveInPlace(MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, n, kd, ab, b.Column(j));
+                    ops.BandTriangularSolveInPlace(MatrixTriangle.Lower, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, n, kd, ab, b.Column(j));
+                }
+            }
+        }
+    }
+}
