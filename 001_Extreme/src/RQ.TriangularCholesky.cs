@@ -7,7 +7,7 @@ namespace Extreme
 
     /// <summary>
     /// The triangular and Cholesky solvers for double that ManagedLapack calls by their LAPACK
-    /// names (DTRTRS, DTBTRS, DPOTRF, DPOTRS, DPBTRS).
+    /// names (DTRTRS, DTBTRS, DPOTRF, DPOTRS, DPBTRF, DPBTRS).
     /// </summary>
     internal partial class RQ
     {
@@ -254,6 +254,155 @@ namespace Extreme
                 {
                     ops.BandTriangularSolveInPlace(MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, n, kd, ab, b.Column(j));
                     ops.BandTriangularSolveInPlace(MatrixTriangle.Lower, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, n, kd, ab, b.Column(j));
+                }
+            }
+        }
+        /// <summary>
+        /// DPBTRF computes the Cholesky factorization of a symmetric positive definite band
+        /// matrix with kd super- or subdiagonals. Blocks of up to 32 columns are used when the
+        /// block size is at most kd; otherwise DPBTF2 does the whole factorization.
+        /// </summary>
+        public static void Dpbtrf(MatrixTriangle uplo, int n, int kd, Array2D<double> ab, out int info)
+        {
+            const int nbmax = 32;
+            const int ldwork = nbmax + 1;
+            LinearAlgebraOperations<double, DoubleComplex> ops = Extreme.Mathematics.CoreImplementations.LinearAlgebra;
+            bool upper = uplo == MatrixTriangle.Upper;
+            int ldab = ab.LeadingDimension;
+            info = 0;
+            if (n < 0) info = -2;
+            else if (kd < 0) info = -3;
+            else if (ldab < kd + 1) info = -5;
+            if (info != 0)
+            {
+                ops.XERBLA("DPBTRF", -info);
+                return;
+            }
+            if (n == 0) return;
+            int nb = Math.Min(Z(1, "DPBTRF", upper ? "U" : "L", n, kd, -1, -1), nbmax);
+            if (nb <= 1 || nb > kd)
+            {
+                Dpbtf2(uplo, n, kd, ab, out info);
+                return;
+            }
+            // The band is addressed as a full matrix with leading dimension ldab - 1; the
+            // triangle of the block that falls outside the band is copied to work.
+            int kld = ldab - 1;
+            Array2D<double> work = new Array2D<double>(new double[ldwork * nbmax], 0, ldwork);
+            int blockInfo;
+            for (int i = 0; i < n; i += nb)
+            {
+                int ib = Math.Min(nb, n - i);
+                if (upper)
+                {
+                    Dpotf2(MatrixTriangle.Upper, ib, ab.From(kd, i, kld), out blockInfo);
+                    if (blockInfo != 0)
+                    {
+                        info = i + blockInfo;
+                        return;
+                    }
+                    if (i + ib < n)
+                    {
+                        int i2 = Math.Min(kd - ib, n - i - ib);
+                        int i3 = Math.Min(ib, n - i - kd);
+                        if (i2 > 0)
+                        {
+                            ops.TriangularSolveInPlace(MatrixOperationSide.Left, MatrixTriangle.Upper, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, ib, i2, 1.0, ab.From(kd, i, kld), ab.From(kd - ib, i + ib, kld));
+                            ops.SymmetricRankUpdate(MatrixTriangle.Upper, TransposeOperation.Transpose, i2, ib, -1.0, ab.From(kd - ib, i + ib, kld), 1.0, ab.From(kd, i + ib, kld));
+                        }
+                        if (i3 > 0)
+                        {
+                            for (int jj = 0; jj < i3; jj++)
+                                for (int ii = jj; ii < ib; ii++)
+                                    work[ii, jj] = ab[ii - jj, jj + i + kd];
+                            ops.TriangularSolveInPlace(MatrixOperationSide.Left, MatrixTriangle.Upper, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, ib, i3, 1.0, ab.From(kd, i, kld), work);
+                            if (i2 > 0)
+                                ops.MultiplyAndAddInPlace(TransposeOperation.Transpose, TransposeOperation.None, i2, i3, ib, -1.0, ab.From(kd - ib, i + ib, kld), work, 1.0, ab.From(ib, i + kd, kld));
+                            ops.SymmetricRankUpdate(MatrixTriangle.Upper, TransposeOperation.Transpose, i3, ib, -1.0, work, 1.0, ab.From(kd, i + kd, kld));
+                            for (int jj = 0; jj < i3; jj++)
+                                for (int ii = jj; ii < ib; ii++)
+                                    ab[ii - jj, jj + i + kd] = work[ii, jj];
+                        }
+                    }
+                }
+                else
+                {
+                    Dpotf2(MatrixTriangle.Lower, ib, ab.From(0, i, kld), out blockInfo);
+                    if (blockInfo != 0)
+                    {
+                        info = i + blockInfo;
+                        return;
+                    }
+                    if (i + ib < n)
+                    {
+                        int i2 = Math.Min(kd - ib, n - i - ib);
+                        int i3 = Math.Min(ib, n - i - kd);
+                        if (i2 > 0)
+                        {
+                            ops.TriangularSolveInPlace(MatrixOperationSide.Right, MatrixTriangle.Lower, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, i2, ib, 1.0, ab.From(0, i, kld), ab.From(ib, i, kld));
+                            ops.SymmetricRankUpdate(MatrixTriangle.Lower, TransposeOperation.None, i2, ib, -1.0, ab.From(ib, i, kld), 1.0, ab.From(0, i + ib, kld));
+                        }
+                        if (i3 > 0)
+                        {
+                            for (int jj = 0; jj < ib; jj++)
+                                for (int ii = 0; ii <= Math.Min(jj, i3 - 1); ii++)
+                                    work[ii, jj] = ab[kd - jj + ii, jj + i];
+                            ops.TriangularSolveInPlace(MatrixOperationSide.Right, MatrixTriangle.Lower, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, i3, ib, 1.0, ab.From(0, i, kld), work);
+                            if (i2 > 0)
+                                ops.MultiplyAndAddInPlace(TransposeOperation.None, TransposeOperation.Transpose, i3, i2, ib, -1.0, work, ab.From(ib, i, kld), 1.0, ab.From(kd - ib, i + ib, kld));
+                            ops.SymmetricRankUpdate(MatrixTriangle.Lower, TransposeOperation.None, i3, ib, -1.0, work, 1.0, ab.From(0, i + kd, kld));
+                            for (int jj = 0; jj < ib; jj++)
+                                for (int ii = 0; ii <= Math.Min(jj, i3 - 1); ii++)
+                                    ab[kd - jj + ii, jj + i] = work[ii, jj];
+                        }
+                    }
+                }
+            }
+        }
+
+        /// <summary>
+        /// DPBTF2 is the unblocked band Cholesky factorization. A non-positive pivot stops it
+        /// with info = its one-based column.
+        /// </summary>
+        public static void Dpbtf2(MatrixTriangle uplo, int n, int kd, Array2D<double> ab, out int info)
+        {
+            LinearAlgebraOperations<double, DoubleComplex> ops = Extreme.Mathematics.CoreImplementations.LinearAlgebra;
+            bool upper = uplo == MatrixTriangle.Upper;
+            int ldab = ab.LeadingDimension;
+            info = 0;
+            if (n < 0) info = -2;
+            else if (kd < 0) info = -3;
+            else if (ldab < kd + 1) info = -5;
+            if (info != 0)
+            {
+                ops.XERBLA("DPBTF2", -info);
+                return;
+            }
+            int kld = Math.Max(1, ldab - 1);
+            for (int j = 0; j < n; j++)
+            {
+                int diagonalRow = upper ? kd : 0;
+                double ajj = ab[diagonalRow, j];
+                if (ajj <= 0.0)
+                {
+                    info = j + 1;
+                    return;
+                }
+                ajj = Math.Sqrt(ajj);
+                ab[diagonalRow, j] = ajj;
+                int kn = Math.Min(kd, n - j - 1);
+                if (kn > 0)
+                {
+                    if (upper)
+                    {
+                        ops.MultiplyInPlace(kn, 1.0 / ajj, ab.VectorFrom(kd - 1, j + 1, kld));
+                        ops.SymmetricRankUpdate(MatrixTriangle.Upper, kn, -1.0, ab.VectorFrom(kd - 1, j + 1, kld), ab.From(kd, j + 1, kld));
+                    }
+                    else
+                    {
+                        ops.MultiplyInPlace(kn, 1.0 / ajj, ab.VectorFrom(1, j, 1));
+                        ops.SymmetricRankUpdate(MatrixTriangle.Lower, kn, -1.0, ab.VectorFrom(1, j, 1), ab.From(0, j + 1, kld));
+                    }
                 }
             }
         }
