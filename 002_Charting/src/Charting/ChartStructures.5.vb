@@ -40,6 +40,12 @@ Partial Module ChartStructures
 
         End Sub
 
+        ''' <summary>Writes Version, Active and the tick in the order ParseText reads them.</summary>
+        Friend Function Serialize() As String
+            Dim d As String = Tolerances.DataLimitsDelimiter
+            Return Version.ToString & d & Active.ToString & d & Tick.SerializeTickmark()
+        End Function
+
 
         ''' <summary>
         ''' Returns a boxed copy that callers cast back to DataTickmarkStructure. Structure fields go through their own
@@ -94,6 +100,27 @@ Partial Module ChartStructures
                 Me.Transparency = CInt(ColorConversion.ToDouble2(Fld(I)))
             End If
 
+        End Sub
+
+        ''' <summary>
+        ''' Writes Version, FillType, the fill, TransparencyType and Transparency in the order
+        ''' ParseText reads them.
+        ''' </summary>
+        Friend Function Serialize() As String
+            Dim d As String = Tolerances.FillFormatDelimiter
+            Return Version.ToString & d & FillType.ToString & d & Fill.Serialize() & d & TransparencyType.ToString & d & Transparency.ToString
+        End Function
+
+        ''' <summary>
+        ''' A solid fill of color c with transparency t, stored inline (FillType and
+        ''' TransparencyType 0).
+        ''' </summary>
+        Friend Sub Initialize(ByVal c As System.Drawing.Color, ByVal t As Integer)
+            Version = 0
+            FillType = 0
+            Fill.Initialize(c)
+            TransparencyType = 0
+            Transparency = t
         End Sub
 
 
