@@ -7,7 +7,7 @@ namespace Extreme
 
     /// <summary>
     /// The triangular and Cholesky solvers for double that ManagedLapack calls by their LAPACK
-    /// names (DTRTRS, DTBTRS, DPOTRF, DPOTRS, DPBTRF, DPBTRS).
+    /// names (DTRTRS, DTBTRS, DPOTRF, DPOTRI, DPOTRS, DPBTRF, DPBTRS).
     /// </summary>
     internal partial class RQ
     {
@@ -188,6 +188,122 @@ namespace Extreme
                         // Column j of L below the diagonal.
                         ops.MultiplyAndAddInPlace(TransposeOperation.None, n - j - 1, j, -1.0, a.From(j + 1, 0), a.RowFrom(j, 0), 1.0, a.ColumnFrom(j + 1, j));
                         ops.MultiplyInPlace(n - j - 1, 1.0 / ajj, a.ColumnFrom(j + 1, j));
+                    }
+                }
+            }
+        }
+
+        /// <summary>
+        /// DPOTRI computes the inverse of a symmetric positive definite matrix from the Cholesky
+        /// factor that DPOTRF computed: the factor is inverted (DTRTRI), then multiplied by its
+        /// transpose (DLAUUM). info &gt; 0 means a zero diagonal element of the factor.
+        /// </summary>
+        public static void Dpotri(MatrixTriangle uplo, int n, Array2D<double> a, out int info)
+        {
+            LinearAlgebraOperations<double, DoubleComplex> ops = Extreme.Mathematics.CoreImplementations.LinearAlgebra;
+            info = 0;
+            if (n < 0) info = -2;
+            else if (a.LeadingDimension < Math.Max(1, n)) info = -4;
+            if (info != 0)
+            {
+                ops.XERBLA("DPOTRI", -info);
+                return;
+            }
+            if (n == 0) return;
+            V(uplo, MatrixDiagonal.NonUnitDiagonal, n, a, out info);
+            if (info > 0) return;
+            Dlauum(uplo, n, a, out info);
+        }
+
+        /// <summary>
+        /// DLAUUM computes U*U' or L'*L of the triangle of a, in place, blocked with the block
+        /// size from the tuning query.
+        /// </summary>
+        public static void Dlauum(MatrixTriangle uplo, int n, Array2D<double> a, out int info)
+        {
+            LinearAlgebraOperations<double, DoubleComplex> ops = Extreme.Mathematics.CoreImplementations.LinearAlgebra;
+            bool upper = uplo == MatrixTriangle.Upper;
+            info = 0;
+            if (n < 0) info = -2;
+            else if (a.LeadingDimension < Math.Max(1, n)) info = -4;
+            if (info != 0)
+            {
+                ops.XERBLA("DLAUUM", -info);
+                return;
+            }
+            if (n == 0) return;
+            int nb = Z(1, "DLAUUM", upper ? "U" : "L", n, -1, -1, -1);
+            if (nb <= 1 || nb >= n)
+            {
+                Dlauu2(uplo, n, a, out info);
+                return;
+            }
+            for (int i = 0; i < n; i += nb)
+            {
+                int ib = Math.Min(nb, n - i);
+                if (upper)
+                {
+                    ops.TriangularMultiplyInPlace(MatrixOperationSide.Right, MatrixTriangle.Upper, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, i, ib, 1.0, a.From(i, i), a.From(0, i));
+                    Dlauu2(MatrixTriangle.Upper, ib, a.From(i, i), out info);
+                    if (i + ib < n)
+                    {
+                        ops.MultiplyAndAddInPlace(TransposeOperation.None, TransposeOperation.Transpose, i, ib, n - i - ib, 1.0, a.From(0, i + ib), a.From(i, i + ib), 1.0, a.From(0, i));
+                        ops.SymmetricRankUpdate(MatrixTriangle.Upper, TransposeOperation.None, ib, n - i - ib, 1.0, a.From(i, i + ib), 1.0, a.From(i, i));
+                    }
+                }
+                else
+                {
+                    ops.TriangularMultiplyInPlace(MatrixOperationSide.Left, MatrixTriangle.Lower, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, ib, i, 1.0, a.From(i, i), a.From(i, 0));
+                    Dlauu2(MatrixTriangle.Lower, ib, a.From(i, i), out info);
+                    if (i + ib < n)
+                    {
+                        ops.MultiplyAndAddInPlace(TransposeOperation.Transpose, TransposeOperation.None, ib, i, n - i - ib, 1.0, a.From(i + ib, i), a.From(i + ib, 0), 1.0, a.From(i, 0));
+                        ops.SymmetricRankUpdate(MatrixTriangle.Lower, TransposeOperation.Transpose, ib, n - i - ib, 1.0, a.From(i + ib, i), 1.0, a.From(i, i));
+                    }
+                }
+            }
+        }
+
+        /// <summary>
+        /// DLAUU2 is the unblocked form of DLAUUM.
+        /// </summary>
+        public static void Dlauu2(MatrixTriangle uplo, int n, Array2D<double> a, out int info)
+        {
+            LinearAlgebraOperations<double, DoubleComplex> ops = Extreme.Mathematics.CoreImplementations.LinearAlgebra;
+            bool upper = uplo == MatrixTriangle.Upper;
+            info = 0;
+            if (n < 0) info = -2;
+            else if (a.LeadingDimension < Math.Max(1, n)) info = -4;
+            if (info != 0)
+            {
+                ops.XERBLA("DLAUU2", -info);
+                return;
+            }
+            for (int i = 0; i < n; i++)
+            {
+                double aii = a[i, i];
+                if (upper)
+                {
+                    if (i < n - 1)
+                    {
+                        a[i, i] = ops.DotProduct(n - i, a.RowFrom(i, i), a.RowFrom(i, i));
+                        ops.MultiplyAndAddInPlace(TransposeOperation.None, i, n - i - 1, 1.0, a.From(0, i + 1), a.RowFrom(i, i + 1), aii, a.ColumnFrom(0, i));
+                    }
+                    else
+                    {
+                        ops.MultiplyInPlace(i + 1, aii, a.ColumnFrom(0, i));
+                    }
+                }
+                else
+                {
+                    if (i < n - 1)
+                    {
+                        a[i, i] = ops.DotProduct(n - i, a.ColumnFrom(i, i), a.ColumnFrom(i, i));
+                        ops.MultiplyAndAddInPlace(TransposeOperation.Transpose, n - i - 1, i, 1.0, a.From(i + 1, 0), a.ColumnFrom(i + 1, i), aii, a.RowFrom(i, 0));
+                    }
+                    else
+                    {
+                        ops.MultiplyInPlace(i + 1, aii, a.RowFrom(i, 0));
                     }
                 }
             }
