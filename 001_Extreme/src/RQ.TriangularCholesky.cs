@@ -7,7 +7,7 @@ namespace Extreme
 
     /// <summary>
     /// The triangular and Cholesky solvers for double that ManagedLapack calls by their LAPACK
-    /// names (DTRTRS, DTBTRS, DPOTRF, DPOTRI, DPOTRS, DPBTRF, DPBTRS).
+    /// names (DTRTRS, DTRCON, DTBTRS, DPOTRF, DPOTRI, DPOTRS, DPOCON, DPBTRF, DPBTRS, DPBCON).
     /// </summary>
     internal partial class RQ
     {
@@ -521,6 +521,177 @@ namespace Extreme
                     }
                 }
             }
+        }
+
+        /// <summary>
+        /// DTRCON estimates the reciprocal condition number of a triangular matrix in the 1-norm
+        /// or the infinity-norm. work needs 3*n elements, iwork n.
+        /// </summary>
+        public static void Dtrcon(MatrixNorm norm, MatrixTriangle uplo, MatrixDiagonal diag, int n, Array2D<double> a,
+            out double rcond, Array1D<double> work, Array1D<int> iwork, out int info)
+        {
+            LinearAlgebraOperations<double, DoubleComplex> ops = Extreme.Mathematics.CoreImplementations.LinearAlgebra;
+            bool onenrm = norm == MatrixNorm.OneNorm;
+            rcond = 0.0;
+            info = 0;
+            if (!onenrm && norm != MatrixNorm.InfinityNorm) info = -1;
+            else if (n < 0) info = -4;
+            else if (a.LeadingDimension < Math.Max(1, n)) info = -6;
+            if (info != 0)
+            {
+                ops.XERBLA("DTRCON", -info);
+                return;
+            }
+            if (n == 0)
+            {
+                rcond = 1.0;
+                return;
+            }
+            double smlnum = DLAMCH('S') * Math.Max(1, n);
+            double anorm = ops.TriangularMatrixNorm(norm, uplo, diag, n, n, a);
+            if (anorm <= 0.0) return;
+            double ainvnm = 0.0;
+            double scale;
+            MatrixNorm normin = MatrixNorm.OneNorm;
+            int kase1 = onenrm ? 1 : 2;
+            int kase = 0;
+            Array1D<int> isave = new Array1D<int>(3);
+            while (true)
+            {
+                // Reverse communication: kase 1 or 2 asks for work to be multiplied by inv(A) or
+                // inv(A'); kase 0 means ainvnm holds the estimate.
+                O(n, work.From(n), work, iwork, ref ainvnm, ref kase, isave);
+                if (kase == 0) break;
+                if (kase == kase1)
+                    O(uplo, TransposeOperation.None, diag, normin, n, a, work, out scale, work.From(2 * n), out info);
+                else
+                    O(uplo, TransposeOperation.Transpose, diag, normin, n, a, work, out scale, work.From(2 * n), out info);
+                if (scale != 1.0)
+                {
+                    // Dividing by scale would overflow, or scale is zero: rcond stays 0.
+                    int ix = ops.AbsoluteMaxIndex(n, work);
+                    if (scale < Math.Abs(work[ix]) * smlnum || scale == 0.0) return;
+                    O(n, scale, work);
+                }
+            }
+            if (ainvnm != 0.0)
+                rcond = (1.0 / anorm) / ainvnm;
+        }
+
+        /// <summary>
+        /// DPOCON estimates the reciprocal condition number in the 1-norm of a symmetric positive
+        /// definite matrix from its Cholesky factor and its norm anorm. work needs 3*n elements,
+        /// iwork n.
+        /// </summary>
+        public static void Dpocon(MatrixTriangle uplo, int n, Array2D<double> a, double anorm,
+            out double rcond, Array1D<double> work, Array1D<int> iwork, out int info)
+        {
+            LinearAlgebraOperations<double, DoubleComplex> ops = Extreme.Mathematics.CoreImplementations.LinearAlgebra;
+            rcond = 0.0;
+            info = 0;
+            if (n < 0) info = -2;
+            else if (a.LeadingDimension < Math.Max(1, n)) info = -4;
+            else if (anorm < 0.0) info = -5;
+            if (info != 0)
+            {
+                ops.XERBLA("DPOCON", -info);
+                return;
+            }
+            if (n == 0)
+            {
+                rcond = 1.0;
+                return;
+            }
+            if (anorm == 0.0) return;
+            double smlnum = DLAMCH('S');
+            double ainvnm = 0.0;
+            double scalel, scaleu;
+            MatrixNorm normin = MatrixNorm.OneNorm;
+            int kase = 0;
+            Array1D<int> isave = new Array1D<int>(3);
+            while (true)
+            {
+                O(n, work.From(n), work, iwork, ref ainvnm, ref kase, isave);
+                if (kase == 0) break;
+                if (uplo == MatrixTriangle.Upper)
+                {
+                    // inv(U') then inv(U).
+                    O(MatrixTriangle.Upper, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scalel, work.From(2 * n), out info);
+                    O(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scaleu, work.From(2 * n), out info);
+                }
+                else
+                {
+                    // inv(L) then inv(L').
+                    O(MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scalel, work.From(2 * n), out info);
+                    O(MatrixTriangle.Lower, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, a, work, out scaleu, work.From(2 * n), out info);
+                }
+                double scale = scalel * scaleu;
+                if (scale != 1.0)
+                {
+                    int ix = ops.AbsoluteMaxIndex(n, work);
+                    if (scale < Math.Abs(work[ix]) * smlnum || scale == 0.0) return;
+                    O(n, scale, work);
+                }
+            }
+            if (ainvnm != 0.0)
+                rcond = (1.0 / ainvnm) / anorm;
+        }
+
+        /// <summary>
+        /// DPBCON is DPOCON for a band matrix with kd super- or subdiagonals, from the factor that
+        /// DPBTRF computed.
+        /// </summary>
+        public static void Dpbcon(MatrixTriangle uplo, int n, int kd, Array2D<double> ab, double anorm,
+            out double rcond, Array1D<double> work, Array1D<int> iwork, out int info)
+        {
+            LinearAlgebraOperations<double, DoubleComplex> ops = Extreme.Mathematics.CoreImplementations.LinearAlgebra;
+            rcond = 0.0;
+            info = 0;
+            if (n < 0) info = -2;
+            else if (kd < 0) info = -3;
+            else if (ab.LeadingDimension < kd + 1) info = -5;
+            else if (anorm < 0.0) info = -6;
+            if (info != 0)
+            {
+                ops.XERBLA("DPBCON", -info);
+                return;
+            }
+            if (n == 0)
+            {
+                rcond = 1.0;
+                return;
+            }
+            if (anorm == 0.0) return;
+            double smlnum = DLAMCH('S');
+            double ainvnm = 0.0;
+            double scalel, scaleu;
+            MatrixNorm normin = MatrixNorm.OneNorm;
+            int kase = 0;
+            Array1D<int> isave = new Array1D<int>(3);
+            while (true)
+            {
+                O(n, work.From(n), work, iwork, ref ainvnm, ref kase, isave);
+                if (kase == 0) break;
+                if (uplo == MatrixTriangle.Upper)
+                {
+                    O(MatrixTriangle.Upper, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, kd, ab, work, out scalel, work.From(2 * n), out info);
+                    O(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, kd, ab, work, out scaleu, work.From(2 * n), out info);
+                }
+                else
+                {
+                    O(MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, kd, ab, work, out scalel, work.From(2 * n), out info);
+                    O(MatrixTriangle.Lower, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, kd, ab, work, out scaleu, work.From(2 * n), out info);
+                }
+                double scale = scalel * scaleu;
+                if (scale != 1.0)
+                {
+                    int ix = ops.AbsoluteMaxIndex(n, work);
+                    if (scale < Math.Abs(work[ix]) * smlnum || scale == 0.0) return;
+                    O(n, scale, work);
+                }
+            }
+            if (ainvnm != 0.0)
+                rcond = (1.0 / ainvnm) / anorm;
         }
     }
 }
