@@ -259,7 +259,7 @@ namespace Extreme
                 bool signsChanged = false;
                 for (index = 0; index < n; index++)
                 {
-                    if (Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.CopySign(Operations<A>.One, x[index])) != isgn[index])
+                    if (Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.RoundToInt32(Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.CopySign(Operations<A>.One, x[index])) != isgn[index])
                     {
                         signsChanged = true;
                         break;
