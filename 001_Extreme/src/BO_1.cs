@@ -90,7 +90,7 @@ namespace Extreme {
             info = 0;
             int leadingDimension = matrix.LeadingDimension;
             // The delegate is cached lazily in a static field so that later calls reuse it.
-            if (BO<A>.abw == null) BO<A>.abw = new System.Func<Extreme.Mathematics.Complex<A>, A>(BO<A>.QB);
+            if (BO<A>.abw == null) BO<A>.abw = new System.Func<Extreme.Mathematics.Complex<A>, A>(BO<A>.Cabs1);
             System.Func<Extreme.Mathematics.Complex<A>, A> absSum = BO<A>.abw;
             bool upper = storedTriangle == Extreme.Mathematics.MatrixTriangle.Upper;
             if (!upper && storedTriangle != Extreme.Mathematics.MatrixTriangle.Lower) info = -1;
@@ -138,7 +138,7 @@ namespace Extreme {
                     // A column that is entirely zero, or whose diagonal fails the BO<A>.O test, is
                     // left unpivoted. Only the first such column is recorded in info, and its
                     // diagonal is made real.
-                    if (Extreme.Mathematics.Operations<A>.EqualTo.Invoke(Extreme.Mathematics.Operations<A>.Max(absDiagonal, columnMax), Extreme.Mathematics.Operations<A>.Zero) || BO<A>.O(absDiagonal)) {
+                    if (Extreme.Mathematics.Operations<A>.EqualTo.Invoke(Extreme.Mathematics.Operations<A>.Max(absDiagonal, columnMax), Extreme.Mathematics.Operations<A>.Zero) || Extreme.Mathematics.Operations<A>.IsNaN(absDiagonal)) {
                         if (info == 0) info = k + 1;
                         kp = k;
                         matrix[k, k] = new Extreme.Mathematics.Complex<A>(matrix[k, k].Re);
@@ -249,7 +249,7 @@ namespace Extreme {
                         maxRow = k + Extreme.Mathematics.Generic.CoreImplementations<A>.Blas.AbsoluteMaxIndex(order - k - 1, (Extreme.Collections.ArraySlice<Extreme.Mathematics.Complex<A>>)matrix.ColumnFrom(k + 1, k)) + 1;
                         columnMax = absSum.Invoke(matrix[maxRow, k]);
                     } else columnMax = Extreme.Mathematics.Operations<A>.Zero;
-                    if (Extreme.Mathematics.Operations<A>.EqualTo.Invoke(Extreme.Mathematics.Operations<A>.Max(absDiagonal, columnMax), Extreme.Mathematics.Operations<A>.Zero) || BO<A>.O(absDiagonal)) {
+                    if (Extreme.Mathematics.Operations<A>.EqualTo.Invoke(Extreme.Mathematics.Operations<A>.Max(absDiagonal, columnMax), Extreme.Mathematics.Operations<A>.Zero) || Extreme.Mathematics.Operations<A>.IsNaN(absDiagonal)) {
                         if (info == 0) info = k + 1;
                         kp = k;
                         matrix[k, k] = new Extreme.Mathematics.Complex<A>(matrix[k, k].Re);

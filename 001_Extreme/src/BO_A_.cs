@@ -61,7 +61,7 @@ Array1D<Complex<A>> eigenvalues, int iloz, int ihiz, Array2D<Complex<A>> z, Arra
             bool finished = false;
             string jbcmpz = new string(' ', 2);
             Array2D<Complex<A>> dummy = new Array2D<Complex<A>>(1, 1);
-            if (abn == null) abn = HB;
+            if (abn == null) abn = Cabs1;
             System.Func<Complex<A>, A> cabs1 = abn;
             info = 0;
             if (n == 0) {
@@ -324,7 +324,7 @@ int nv, Array2D<Complex<A>> wv, Array1D<Complex<A>> work, int lwork) {
             int ldh = h.LeadingDimension;
             int ldv = v.LeadingDimension;
             int ldt = t.LeadingDimension;
-            if (abo == null) abo = IB;
+            if (abo == null) abo = Cabs1;
             System.Func<Complex<A>, A> cabs1 = abo;
             // Workspace needed: the Hessenberg reduction or the apply of its reflectors (each plus
             // jw), or the QR of the window, whichever is largest.
