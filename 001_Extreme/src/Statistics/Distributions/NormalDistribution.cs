@@ -51,6 +51,15 @@ namespace Extreme.Statistics.Distributions
 
         public override double DistributionFunction(double x)
         {
+            return DistributionFunction(x, mean, standardDeviation);
+        }
+
+        /// <summary>
+        /// Gets the distribution function at <paramref name="x"/> of the normal distribution with
+        /// the given mean and standard deviation.
+        /// </summary>
+        public static double DistributionFunction(double x, double mean, double standardDeviation)
+        {
             return 0.5 * Special.Erfc(-(x - mean) / (standardDeviation * Math.Sqrt(2.0)));
         }
 
