@@ -229,9 +229,9 @@ namespace Extreme.Statistics.Tests
         protected override double CalculateStatistic()
         {
             if (object.ReferenceEquals(Sample1, null))
-                throw BasicExceptions.VariableNotSet("Sample1");
+                ThrowHelper.ThrowNoSample();
             if (object.ReferenceEquals(Sample2, null))
-                throw BasicExceptions.VariableNotSet("Sample2");
+                ThrowHelper.ThrowNoSample();
 
             // Must be set before the rank sums, because the accessors check groupIndex against its
             // length.
