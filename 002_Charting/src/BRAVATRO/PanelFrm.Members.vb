@@ -1,0 +1,31 @@
+Namespace BRAVATRO
+Partial Public NotInheritable Class PanelFrm
+    Inherits System.Windows.Forms.Form
+
+    ''' <summary>Checks the check box of field item (ButtonGridClick's select-all buttons).</summary>
+    Private Sub CheckItem(ByVal item As Integer)
+        Checkbox1(item).Checked = True
+    End Sub
+
+    ''' <summary>Clears the check box of field item (ButtonGridClick's clear buttons).</summary>
+    Private Sub UncheckItem(ByVal item As Integer)
+        Checkbox1(item).Checked = False
+    End Sub
+
+    ''' <summary>The program's main window (the data grid), whose font the tab buttons take.</summary>
+    Private Function GetMainForm() As GridForm
+        Return Charting.AppContext.ChartFormFactory.GetMainForm()
+    End Function
+
+    ''' <summary>The procedure form the tabs sit on: this panel.</summary>
+    Private Function FindProcForm() As PanelFrm
+        Return Me
+    End Function
+
+    ''' <summary>The label at the top of the panel that shows the active tab's caption.</summary>
+    Private Function GetTitleLabel() As RENLEVO1.LabelNC
+        Return PanelTopLabel1
+    End Function
+
+End Class
+End Namespace
