@@ -13,7 +13,7 @@ Partial Module BoxPlotModule
 
             V(0) = StringTable2.GetText(2624)
             b = V
-            Ptr = StringSplitter.ParseFields(SD2, C2, b)
+            Ptr = LineParser.ParseFields(SD2, C2, b)
             ' Fewer than eleven fields means the text is unusable, so the structure falls back to
             ' defaults and nothing below runs. The total field count still depends on NumLines and
             ' NumOrder, which are read later.

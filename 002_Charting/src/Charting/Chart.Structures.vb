@@ -362,7 +362,7 @@ Partial Module ChartStructures
             Dim NumFields As Integer
             Dim FieldIndex As Integer
             Fields = {GetString(2624)}
-            NumFields = StringSplitter.ParseFields(Source, ListSeparator, Fields)
+            NumFields = LineParser.ParseFields(Source, ListSeparator, Fields)
             ' A string with three fields or fewer resets the record to Version 0 with every flag
             ' false. This stops it from reading Fields(4) when that field is not there.
             If NumFields <= 3 Then
@@ -564,7 +564,7 @@ Partial Module ChartStructures
             Dim NumFields As Integer
 
             Fields = {GetString(2624)}
-            NumFields = StringSplitter.ParseFields(Source, FieldSeparator2, Fields)
+            NumFields = LineParser.ParseFields(Source, FieldSeparator2, Fields)
             ' A string with four fields or fewer resets the line through ConfigureArrows: no
             ' arrows, pattern 0, width 1. FillType, StyleType, TransparencyType and WidthType keep
             ' whatever values they had before.

@@ -14,7 +14,7 @@ Partial Module ChartStructures
 
             ' Fields are read from index 1 onward, so element 0 is never taken as a setting.
             VNs(0) = "PLOTSHIFTS.FRM"
-            TotalUsedFields = StringSplitter.ParseFields(settingsText, Tolerances.RecordSeparator, VNs)
+            TotalUsedFields = LineParser.ParseFields(settingsText, Tolerances.RecordSeparator, VNs)
 
             ' These hold four elements, indices 0 to 3, and both branches assign all four.
             ReDim Margin(3)

@@ -206,7 +206,7 @@ Partial Module ChartStructures
             ReDim x(0)
             x(0) = ResourceStrings.GetString(2624)
             ans = s
-            n = StringSplitter.ParseFields(ans, Tolerances.LineGroupsSeparator, x)
+            n = LineParser.ParseFields(ans, Tolerances.LineGroupsSeparator, x)
 
             ' With at most one field there is nothing usable to read, so the record falls back to
             ' default groups.
@@ -339,7 +339,7 @@ Partial Module ChartStructures
             ReDim x(0)
             x(0) = ResourceStrings.GetString(2624)
             ans = s
-            n = StringSplitter.ParseFields(ans, Tolerances.LineSeparator, x)
+            n = LineParser.ParseFields(ans, Tolerances.LineSeparator, x)
 
             ' Eight or fewer fields means an older or empty record, so every member gets a
             ' default. The nested Line and PN are built from the same resource string.
@@ -471,7 +471,7 @@ Partial Module ChartStructures
             ReDim x(0)
             x(0) = ResourceStrings.GetString(2624)
             ans = s
-            n = StringSplitter.ParseFields(ans, Tolerances.Line1Separator, x)
+            n = LineParser.ParseFields(ans, Tolerances.Line1Separator, x)
 
             ' Three or fewer fields falls back to defaults. LineAddEnds is cleared field by field
             ' here rather than through Initialize.
@@ -706,7 +706,7 @@ Partial Module ChartStructures
             ReDim x(0)
             x(0) = ResourceStrings.GetString(2624)
             ans = s
-            n = StringSplitter.ParseFields(ans, Tolerances.MetaSeparator, x)
+            n = LineParser.ParseFields(ans, Tolerances.MetaSeparator, x)
 
             ' Parse writes into the existing arrays and never allocates them. AxisLoc, iExtend,
             ' iExtendActive, ShowAxis, Title1 and Title2 must already exist with at least 4

@@ -113,7 +113,7 @@ Namespace Charting
             Friend Sub Deserialize(ByVal S As String)
 
                 Dim Flag() As String = {ResourceStrings.GetString(2624)}
-                Dim Index1 As Integer = StringSplitter.ParseFields(S, Tolerances.FieldSeparator, Flag)
+                Dim Index1 As Integer = LineParser.ParseFields(S, Tolerances.FieldSeparator, Flag)
                 If Index1 <= 7 Then
                     Version = 0
                     Brsh.Parse(ResourceStrings.GetString(50052))
@@ -371,7 +371,7 @@ Namespace Charting
 
                 Dim Flag() As String = {ResourceStrings.GetString(2624)}
                 ' This level uses ValueSeparator, not the FieldSeparator that SymType uses.
-                Dim Index1 As Integer = StringSplitter.ParseFields(S, Tolerances.ValueSeparator, Flag)
+                Dim Index1 As Integer = LineParser.ParseFields(S, Tolerances.ValueSeparator, Flag)
                 ' Three fields or fewer are treated as no saved data, and a default of one group
                 ' and one reference is built.
                 If Index1 <= 3 Then

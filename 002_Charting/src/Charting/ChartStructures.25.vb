@@ -15,7 +15,7 @@ Partial Module ChartStructures
             V(0) = ResourceStrings.GetString(2624)
 
             ' V(0) is preset before the split, and the fields this method uses start at index 1.
-            N = StringSplitter.ParseFields(InString, Tolerances.SymbolSeparator, V)
+            N = LineParser.ParseFields(InString, Tolerances.SymbolSeparator, V)
 
             ' Each N test compares N with the highest index the branch after it reads. Nine or
             ' fewer means the ten base fields are not all present, so the whole symbol is reset
@@ -557,7 +557,7 @@ Partial Module ChartStructures
             ReDim V(0)
             V(0) = ResourceStrings.GetString(2624)
 
-            N = StringSplitter.ParseFields(InString, Tolerances.LineSeparator, V)
+            N = LineParser.ParseFields(InString, Tolerances.LineSeparator, V)
 
             Init_Lite()
 

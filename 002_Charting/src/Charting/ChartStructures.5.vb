@@ -19,7 +19,7 @@ Partial Module ChartStructures
             Dim FldNum As Integer
             Dim Fld() As String = {ResourceStrings.GetString(2624)}
 
-            FldNum = StringSplitter.ParseFields(Rec, Tolerances.DataLimitsDelimiter, Fld)
+            FldNum = LineParser.ParseFields(Rec, Tolerances.DataLimitsDelimiter, Fld)
             ' Records with two or fewer fields fall back to defaults. Each structure sets its own
             ' threshold.
             If FldNum <= 2 Then
@@ -76,7 +76,7 @@ Partial Module ChartStructures
             Dim FldNum As Integer
             Dim Fld() As String = {ResourceStrings.GetString(2624)}
 
-            FldNum = StringSplitter.ParseFields(Rec, Tolerances.FillFormatDelimiter, Fld)
+            FldNum = LineParser.ParseFields(Rec, Tolerances.FillFormatDelimiter, Fld)
             ' Records with three or fewer fields take the defaults.
             If FldNum <= 3 Then
                 Me.Version = 0
@@ -258,7 +258,7 @@ Partial Module ChartStructures
             Dim FldNum As Integer
             Dim Fld() As String = {ResourceStrings.GetString(2624)}
 
-            FldNum = StringSplitter.ParseFields(Rec, Tolerances.FillGroupsDelimiter, Fld)
+            FldNum = LineParser.ParseFields(Rec, Tolerances.FillGroupsDelimiter, Fld)
             ' Default record: NumGroups = 1 gives two groups, and each is parsed from the default
             ' resource string.
             If FldNum <= 3 Then
@@ -337,7 +337,7 @@ Partial Module ChartStructures
             Dim FldNum As Integer
             Dim Fld() As String = {ResourceStrings.GetString(2624)}
 
-            FldNum = StringSplitter.ParseFields(Rec, Tolerances.DataLimitsDelimiter, Fld)
+            FldNum = LineParser.ParseFields(Rec, Tolerances.DataLimitsDelimiter, Fld)
             ' Records with four or fewer fields set every factor count to zero.
             If FldNum <= 4 Then
                 Me.Version = 0
@@ -386,7 +386,7 @@ Partial Module ChartStructures
             Dim FldNum As Integer
             Dim Fld() As String = {ResourceStrings.GetString(2624)}
 
-            FldNum = StringSplitter.ParseFields(Rec, Tolerances.DensityDelimiter, Fld)
+            FldNum = LineParser.ParseFields(Rec, Tolerances.DensityDelimiter, Fld)
             ' Records with eight or fewer fields take these defaults. MaxXDensity, XMin, XMax and
             ' XY are neither read here nor written by Serialize, so they keep whatever values the
             ' structure already holds.
@@ -493,7 +493,7 @@ Partial Module ChartStructures
             Dim FldNum As Integer
             Dim Fld() As String = {ResourceStrings.GetString(2624)}
 
-            FldNum = StringSplitter.ParseFields(Rec, Tolerances.FillListDelimiter, Fld)
+            FldNum = LineParser.ParseFields(Rec, Tolerances.FillListDelimiter, Fld)
             ' A short record loads the list from settings through LoadDefault rather than from
             ' fixed values.
             If FldNum <= 3 Then

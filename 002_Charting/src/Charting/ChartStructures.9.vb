@@ -363,7 +363,7 @@ Partial Module ChartStructures
 
         Friend Sub Parse(ByVal Line As String)
             Dim Delims() As String = {Chr(9)}
-            Dim N As Integer = StringSplitter.ParseFields(Line, Tolerances.GridParmsSeparator, Delims)
+            Dim N As Integer = LineParser.ParseFields(Line, Tolerances.GridParmsSeparator, Delims)
             ' One field or fewer means there is nothing after the leading slot, so the defaults
             ' below are used. Color is not assigned in this branch and keeps its prior value.
             If N <= 1 Then
@@ -583,7 +583,7 @@ Partial Module ChartStructures
 
         Friend Sub Parse(ByVal line As String)
             Dim Delims() As String = {Chr(9)}
-            Dim N As Integer = StringSplitter.ParseFields(line, Tolerances.LegendBPSeparator, Delims)
+            Dim N As Integer = LineParser.ParseFields(line, Tolerances.LegendBPSeparator, Delims)
             ' Four fields or fewer cannot hold a full header, so the whole legend is rebuilt from
             ' defaults instead. SegLabel is not touched in either branch.
             If N <= 4 Then

@@ -45,7 +45,7 @@ Partial Module ChartStructures
             ReDim result(0)
             result(0) = "ZZZ"
 
-            RCount = StringSplitter.ParseFields(D, Tolerances.ActiveLineDelimiter, result)
+            RCount = LineParser.ParseFields(D, Tolerances.ActiveLineDelimiter, result)
 
             ' A count of 7 or less counts as missing or older data, and every member is reset to
             ' defaults instead.
@@ -290,7 +290,7 @@ Partial Module ChartStructures
             ReDim result(0)
             result(0) = "ZZZ"
 
-            RCount = StringSplitter.ParseFields(D, Tolerances.AxisParmsDelimiter, result)
+            RCount = LineParser.ParseFields(D, Tolerances.AxisParmsDelimiter, result)
 
             ' A count of 30 or less resets to defaults. IsProbPlot, ProbDistribution,
             ' LogBaseIdOpposite and the other fields that are never stored are not touched on this
@@ -487,7 +487,7 @@ Partial Module ChartStructures
             ReDim result(0)
             result(0) = "ZZZ"
 
-            RCount = StringSplitter.ParseFields(D, Tolerances.Bar0Delimiter, result)
+            RCount = LineParser.ParseFields(D, Tolerances.Bar0Delimiter, result)
 
             ' A count of 8 or less resets every member, with nested members parsing "ZZZ".
             If RCount <= 8 Then

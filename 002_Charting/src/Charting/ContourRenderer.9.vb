@@ -25,7 +25,7 @@ Partial Module ContourRenderer
 
             ' Split on the top-level field delimiter. Nested blocks such as GradientLegend use the
             ' sub-field delimiter, so each of them arrives here as a single field.
-            NumFields = StringSplitter.ParseFields(s, Tolerances.FieldDelimiter, TString)
+            NumFields = LineParser.ParseFields(s, Tolerances.FieldDelimiter, TString)
             ' A string of ten fields or fewer is treated as no saved plot. Every setting is reset
             ' to defaults and nothing is parsed.
             If NumFields <= 10 Then
@@ -322,7 +322,7 @@ Partial Module ContourRenderer
             Dim TString() As String = {ResourceStrings.GetString(2624)}
             Dim nTry As Integer
 
-            nTry = StringSplitter.ParseFields(s, Tolerances.SubFieldDelimiter, TString)
+            nTry = LineParser.ParseFields(s, Tolerances.SubFieldDelimiter, TString)
             ' One sub-field or fewer, which includes an empty string, means no saved legend.
             ' Defaults are applied and nothing else is read.
             If nTry <= 1 Then

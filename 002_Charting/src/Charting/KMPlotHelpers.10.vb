@@ -201,7 +201,7 @@ Partial Module KMPlotHelpers
 
             Dim linesplit() As String = New String(0) {}
             Dim ns, i, k, n As Integer
-            ns = StringSplitter.ParseFields(InStr, Tolerances.Delimiter, linesplit)
+            ns = LineParser.ParseFields(InStr, Tolerances.Delimiter, linesplit)
             ' Ten or fewer fields count as short or old input, and every setting falls back to a
             ' default. Margin must already hold indexes 0 to 3, and iGridLine1 and iGridLine2
             ' indexes 0 to 1, because both branches write into them without ReDim.

@@ -806,7 +806,7 @@ RestartLayout:
 		extra.ColumnWidthType = CInt(table.WidthMode)
 		printInfo.IgnoreColumnHeaderWidths = table.IgnoreColumnWidths
 		If table.WidthMode = ColumnWidthMode.Custom Then
-			widthCount = StringSplitter.SplitWords(table.CustomWidthsText, widthTexts)
+			widthCount = LineParser.SplitWords(table.CustomWidthsText, widthTexts)
 			ReDim extra.CustomColumnWidths(widthCount)
 			For widthIndex = 1 To widthCount
 				' Custom widths are taken as absolute values and rounded to the space width. Words

@@ -111,7 +111,7 @@ Partial Public Structure ScatterPlotType
         Dim j As Integer
         Dim m As Integer
         '
-        f = StringSplitter.ParseFields(d, Tolerances.Separator, e)
+        f = LineParser.ParseFields(d, Tolerances.Separator, e)
         ' With ten or fewer fields nothing is read from d. Defaults come from the PlotSubType this
         ' structure already holds, because the string never carries it.
         If f <= 10 Then

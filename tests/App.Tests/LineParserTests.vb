@@ -1,0 +1,25 @@
+Imports Charting
+
+Public Class LineParserTests
+    <Fact>
+    Public Sub ParseFieldsCountsEmptyAndTrailingFieldsFromIndexOne()
+        ' Pasted rows end with the row separator: the last, empty field counts (callers subtract it).
+        Dim fields() As String = {"preset"}
+        Dim count As Integer = LineParser.ParseFields("a||b|", "|", fields)
+        Assert.Equal(4, count)
+        Assert.Equal(New String() {"preset", "a", "", "b", ""}, fields)
+    End Sub
+
+    <Fact>
+    Public Sub EmptyTextHasNoFields()
+        Dim fields() As String = Nothing
+        Assert.Equal(0, LineParser.GetColumnCount("", "/", fields))
+    End Sub
+
+    <Fact>
+    Public Sub BlankDelimitedLineSplitsAtRunsOfBlanks()
+        Dim fields() As String = Nothing
+        Assert.Equal(3, LineParser.GetBlankColumnCount("  1.5 " & vbTab & " x  7 ", fields))
+        Assert.Equal("x", fields(2))
+    End Sub
+End Class
