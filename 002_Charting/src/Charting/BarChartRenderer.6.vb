@@ -203,13 +203,13 @@ Partial Module BarChartRenderer
             ReDim Preserve metaFileNames(metaFileCount)
             If plotType = BarChartRenderer.PlotKind.ExtendedBar Then
                 RichTextHelper.AppendNote(panel.RichTextBox_Notes, StringTable2.GetText(531786) & metaFileCount)
-                metaFileNames(metaFileCount) = FileHelpers.GetMetaFileName(StringTable2.GetText(531825), StringTable2.GetText(531842))
+                metaFileNames(metaFileCount) = FileHelpers.MakeMetaFileName(StringTable2.GetText(531825), StringTable2.GetText(531842))
             ElseIf plotType = PlotKind.Triplicate Then
                 RichTextHelper.AppendNote(panel.RichTextBox_Notes, StringTable2.GetText(531849) & metaFileCount)
-                metaFileNames(metaFileCount) = FileHelpers.GetMetaFileName(StringTable2.GetText(531918), StringTable2.GetText(531842))
+                metaFileNames(metaFileCount) = FileHelpers.MakeMetaFileName(StringTable2.GetText(531918), StringTable2.GetText(531842))
             ElseIf plotType = PlotKind.Standard Then
                 RichTextHelper.AppendNote(panel.RichTextBox_Notes, StringTable2.GetText(531941) & metaFileCount)
-                metaFileNames(metaFileCount) = FileHelpers.GetMetaFileName(StringTable2.GetText(531980), StringTable2.GetText(531842))
+                metaFileNames(metaFileCount) = FileHelpers.MakeMetaFileName(StringTable2.GetText(531980), StringTable2.GetText(531842))
             End If
             plotIn.SPL.EditInteractive = editInteractive
             plotIn.SPL.MetaFileName = metaFileNames(metaFileCount)

@@ -126,5 +126,129 @@ Friend NotInheritable Class DataFile
         Return Not _isOpen
     End Function
 
+    ''' <summary>
+    ''' Writes one value: a binary file writes it in its own type, an object file serializes it, a
+    ''' text file writes it as a line (numbers in invariant form, so that the typed reads take it back).
+    ''' </summary>
+    Friend Sub Write(ByVal value As Object)
+        Select Case _format
+            Case FileHelpers.StorageFormat.BinaryOutput
+                Select Case Type.GetTypeCode(If(value Is Nothing, GetType(String), value.GetType()))
+                    Case TypeCode.Byte : _binaryWriter.Write(CByte(value))
+                    Case TypeCode.Boolean : _binaryWriter.Write(CBool(value))
+                    Case TypeCode.Int16 : _binaryWriter.Write(CShort(value))
+                    Case TypeCode.Int32 : _binaryWriter.Write(CInt(value))
+                    Case TypeCode.Int64 : _binaryWriter.Write(CLng(value))
+                    Case TypeCode.Single : _binaryWriter.Write(CSng(value))
+                    Case TypeCode.Double : _binaryWriter.Write(CDbl(value))
+                    Case Else : _binaryWriter.Write(If(value Is Nothing, "", CStr(value)))
+                End Select
+            Case FileHelpers.StorageFormat.ObjectOutput
+                _formatter.Serialize(_stream, value)
+            Case Else
+                If TypeOf value Is Double OrElse TypeOf value Is Single Then
+                    _textWriter.WriteLine(DirectCast(value, IFormattable).ToString("R", Globalization.CultureInfo.InvariantCulture))
+                ElseIf TypeOf value Is IFormattable Then
+                    _textWriter.WriteLine(DirectCast(value, IFormattable).ToString(Nothing, Globalization.CultureInfo.InvariantCulture))
+                Else
+                    _textWriter.WriteLine(value)
+                End If
+        End Select
+    End Sub
+
+    Friend Sub WriteValue(ByVal value As Object)
+        Write(value)
+    End Sub
+
+    Friend Sub WriteNumber(ByVal value As Object)
+        Write(value)
+    End Sub
+
+    ''' <summary>The next line of a text file; also given back through line. Nothing at the end.</summary>
+    Friend Function ReadLine(Optional ByRef line As String = Nothing) As String
+        line = _textReader.ReadLine()
+        Return line
+    End Function
+
+    Friend Function GetNextLine() As String
+        Return ReadLine()
+    End Function
+
+    Friend Function AtEndOfFile() As Boolean
+        If _textReader IsNot Nothing Then Return _textReader.Peek() < 0
+        Return _stream.Position >= _stream.Length
+    End Function
+
+    Friend Function EndOfFile() As Boolean
+        Return AtEndOfFile()
+    End Function
+
+    Friend Function IsEndOfFile() As Boolean
+        Return AtEndOfFile()
+    End Function
+
+    ''' <summary>The length of the open file in bytes.</summary>
+    Friend Function GetLength() As Long
+        If _textReader IsNot Nothing Then Return _textReader.BaseStream.Length
+        If _textWriter IsNot Nothing Then Return _textWriter.BaseStream.Length
+        Return _stream.Length
+    End Function
+
+    ''' <summary>The next value of an object or text file, for the typed reads.</summary>
+    Private Function ReadItem() As Object
+        If _format = FileHelpers.StorageFormat.ObjectInput Then Return _formatter.Deserialize(_stream)
+        Return _textReader.ReadLine()
+    End Function
+
+    Private Function ReadNumber() As Double
+        Dim item As Object = ReadItem()
+        If TypeOf item Is String Then Return Double.Parse(CStr(item), Globalization.CultureInfo.InvariantCulture)
+        Return CDbl(item)
+    End Function
+
+    Friend Function ReadByte() As Byte
+        If _binaryReader IsNot Nothing Then Return _binaryReader.ReadByte()
+        Return CByte(ReadNumber())
+    End Function
+
+    Friend Function ReadShort() As Short
+        If _binaryReader IsNot Nothing Then Return _binaryReader.ReadInt16()
+        Return CShort(ReadNumber())
+    End Function
+
+    Friend Function ReadInteger() As Integer
+        If _binaryReader IsNot Nothing Then Return _binaryReader.ReadInt32()
+        Return CInt(ReadNumber())
+    End Function
+
+    Friend Function ReadLong() As Long
+        If _binaryReader IsNot Nothing Then Return _binaryReader.ReadInt64()
+        Return CLng(ReadNumber())
+    End Function
+
+    Friend Function ReadSingle() As Single
+        If _binaryReader IsNot Nothing Then Return _binaryReader.ReadSingle()
+        Return CSng(ReadNumber())
+    End Function
+
+    Friend Function ReadDouble() As Double
+        If _binaryReader IsNot Nothing Then Return _binaryReader.ReadDouble()
+        Return ReadNumber()
+    End Function
+
+    Friend Function ReadBoolean() As Boolean
+        If _binaryReader IsNot Nothing Then Return _binaryReader.ReadBoolean()
+        Return CBool(ReadItem())
+    End Function
+
+    Friend Function ReadString() As String
+        If _binaryReader IsNot Nothing Then Return _binaryReader.ReadString()
+        Return CStr(ReadItem())
+    End Function
+
+    Friend Function ReadText() As String
+        Return ReadString()
+    End Function
+
 End Class
 End Namespace

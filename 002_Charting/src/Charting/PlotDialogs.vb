@@ -24,7 +24,7 @@ Module PlotDialogs
             ' The count is raised before the ReDim so the new name has a slot.
             FileNameCount = FileNameCount + 1
             ReDim Preserve MetafileName(FileNameCount)
-            MetafileName(FileNameCount) = FileHelpers.NewMetafileName(StringTable2.GetText(146738), StringTable2.GetText(531842))
+            MetafileName(FileNameCount) = FileHelpers.MakeMetaFileName(StringTable2.GetText(146738), StringTable2.GetText(531842))
             SPL.MetaFileName = MetafileName(FileNameCount)
             SPL.EditInteractive = EditInteractive
             SPL.Formtype = BRAVATRO.Enums._FormType.HistogramFrm
@@ -440,7 +440,7 @@ Module PlotDialogs
 
 
         Call ChartAxisHelpers.DrawFrame(2, MetaHandle, OutputHandle, GPL(1).Meta.RightEdge, GPL(1).Meta.Bottom, LabelFontName)
-        fn = FileHelpers.NewMetafileName(StringTable2.GetText(533565), StringTable2.GetText(533572))
+        fn = FileHelpers.MakeMetaFileName(StringTable2.GetText(533565), StringTable2.GetText(533572))
         Call ChartAxisHelpers.SaveMetafile(OutputHandle, fn, ScatPlotIn.PictureSizeFlag)
         Call ChartAxisHelpers.EndPlot(OutputHandle)
 

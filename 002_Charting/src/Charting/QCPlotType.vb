@@ -41,7 +41,7 @@ Partial Module AxisLayoutModule
             MetaFileCnt = MetaFileCnt + 1
             ReDim Preserve MetaFileName(MetaFileCnt)
 
-            MetaFileName(MetaFileCnt) = FileHelpers.GetMetaFileName(StringTable2.GetText(536434), StringTable2.GetText(531842))
+            MetaFileName(MetaFileCnt) = FileHelpers.MakeMetaFileName(StringTable2.GetText(536434), StringTable2.GetText(531842))
             sp.MetaFileName = MetaFileName(MetaFileCnt)
             ' The first value of COLS(Item) switches the interactive editor on when it is nonzero.
             ' ReportSettings.ResetDefaults overrides it and skips the editor.
