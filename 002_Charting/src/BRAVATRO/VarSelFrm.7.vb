@@ -53,7 +53,7 @@ Partial Public NotInheritable Class VarSelFrm
                 If InStr(VarName, ValueModule.DefaultCode) > 0 Then
                     num = LineParser.GetColumnCount(VarName, ValueModule.DefaultCode, ExprList)
                 Else
-                    num = LineParser.SplitItems(VarName, ExprList)
+                    num = LineParser.SplitWords(VarName, ExprList)
                 End If
                 '
                 ReDim ConditionIndexes(num)

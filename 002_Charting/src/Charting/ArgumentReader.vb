@@ -143,7 +143,7 @@ Module ArgumentReader
 
                 ' Empty or non-numeric items are skipped, so count can be lower than the number of
                 ' items. Items "2", "abc", "5" yield values(1) = 2, values(2) = 5 and count = 2.
-                itemCount = StringSplitter.Fields(Trim(info(listIndex).Control(0)), items)
+                itemCount = LineParser.SplitFields(Trim(info(listIndex).Control(0)), items)
 
                 For index = 1 To itemCount
                     If Len(items(index)) > 0 Then

@@ -32,7 +32,7 @@ Partial Module ButtonFactory
             Exit Sub
         End If
         If N + i = 2 Then
-            Num = LineParser.GetArgs(sfrac2, X)
+            Num = LineParser.SplitWords(sfrac2, X)
             ' The two-marker form must split into exactly five fields, with the markers in fields
             ' 2 and 4.
             If Num <> 5 Then
@@ -55,7 +55,7 @@ Partial Module ButtonFactory
         Else
             ' With no markers, every field must be a proportion. A field that fails to parse exits
             ' before sfrac is cleared, so the input survives intact.
-            Num = LineParser.GetArgList(sfrac2, X)
+            Num = LineParser.SplitWords(sfrac2, X)
             If Num < 1 Then Exit Sub
             ' PValues is used from index 1; element 0 stays unused.
             ReDim PValues(Num)

@@ -380,7 +380,7 @@ Partial Module ExportHelpers
                 ' the caller's values as they were.
                 If ReturnVal = Windows.Forms.DialogResult.OK Then
                     mFilterIndex = .FilterIndex
-                    mFileName = LineParser.LongDirName(.FileName)
+                    mFileName = LineParser.CleanText(.FileName)
                 End If
             End With
             Return ReturnVal
@@ -433,7 +433,7 @@ Partial Module ExportHelpers
 
                 If ReturnVal = Windows.Forms.DialogResult.OK Then
                     mFilterIndex = .FilterIndex
-                    mFileName = LineParser.LongDirName(.FileName)
+                    mFileName = LineParser.CleanText(.FileName)
                 End If
             End With
             Return ReturnVal
@@ -507,7 +507,7 @@ Partial Module ExportHelpers
 
             ' The text of the chosen filter entry is what FillFileInfo receives.
             Filename = FilterArr(ReportSettings.LoadDlg.FilterIndex)
-            mFileName = LineParser.LongDirName(ReportSettings.LoadDlg.FileName)
+            mFileName = LineParser.CleanText(ReportSettings.LoadDlg.FileName)
 
             ' CurrentFile is reset from DefaultFile, so settings of the previously open file do
             ' not carry over.

@@ -75,7 +75,7 @@ Partial Module ExportHelpers
         End If
         'Get file extension corresponding with filterindex.
         extension = extensions(ReportSettings.DataFileDialog.FilterIndex)
-        fileName = LineParser.CleanFileName(ReportSettings.DataFileDialog.FileName)
+        fileName = LineParser.CleanText(ReportSettings.DataFileDialog.FileName)
 
         If ReportSettings.SheetState.IsExporting And section = ImportSettings.DataSection.Menu Then
           If UCase(Trim(fileName)) = UCase(Trim(ReportSettings.ReportLayout.Name(0))) Then

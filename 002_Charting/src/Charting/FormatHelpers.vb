@@ -1289,7 +1289,7 @@ CTextFormat:
         ' handled exactly like DefaultCode.
         item = Replace(item, StringTable2.GetText(37146), ValueModule.DefaultCode)
         item = Replace(item, StringTable2.GetText(76844), ValueModule.DefaultCode)
-        partCount = LineParser.SplitList(item, parts)
+        partCount = LineParser.SplitWords(item, parts)
         count = 0
         ReDim values(10)
         For part = 1 To partCount

@@ -207,7 +207,7 @@ Lp5:
          Next CntrI
       Else
          ReDim OutStr(0)
-         ElemCnt = LineParser.SplitList(UpStr, OutStr)
+         ElemCnt = LineParser.SplitWords(UpStr, OutStr)
          If ElemCnt < 1 Then
             ErrMsg = StringTable2.GetText(510085)
             GoTo LZ

@@ -361,7 +361,7 @@ Partial Friend NotInheritable Class ImportForm
 					For itemIndex = 0 To _pageIndex - 1
 						messageText = Space(256)
 						StatTransferNative.GetMemberName(envHandle, itemIndex, messageText)
-						_tableNames(itemIndex) = LineParser.TrimBuffer(messageText)
+						_tableNames(itemIndex) = LineParser.CleanText(messageText)
 					Next
 					SheetListBox().SelectionMode = SelectionMode.One
 					listCount = _pageIndex
@@ -380,7 +380,7 @@ Partial Friend NotInheritable Class ImportForm
 					For itemIndex = 0 To _selectedColumnIndex - 1
 						messageText = Space(256)
 						StatTransferNative.GetWksPageName(envHandle, itemIndex, messageText)
-						_tableNames(itemIndex) = LineParser.TrimBuffer(messageText)
+						_tableNames(itemIndex) = LineParser.CleanText(messageText)
 					Next
 					SheetListBox().SelectionMode = SelectionMode.MultiExtended
 					listCount = _selectedColumnIndex

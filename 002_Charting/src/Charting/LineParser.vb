@@ -25,6 +25,16 @@ Public Module LineParser
         Return ParseFields(text, separator, fields)
     End Function
 
+    ''' <summary>Splits at each blank; blanks side by side give empty fields.</summary>
+    Public Function SplitFields(ByVal text As String, ByRef fields() As String) As Integer
+        Return ParseFields(text, " ", fields)
+    End Function
+
+    ''' <summary>A value read from a line, without the blanks around it.</summary>
+    Public Function TrimValue(ByVal text As String) As String
+        Return Trim(text)
+    End Function
+
     ''' <summary>Splits at runs of blanks and tabs: blanks before, after and between words make no fields.</summary>
     Public Function SplitWords(ByVal text As String, ByRef words() As String) As Integer
         Return FillFrom(If(text, "").Split(New Char() {" "c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries), words)

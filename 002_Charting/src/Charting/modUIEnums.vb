@@ -66,7 +66,7 @@ Partial Public Structure LayoutState
             text = Left(text, text.Length - 1)
             trailingTab = True
         End If
-        exclusionCount = LineParser.SplitItems(exclusions, excluded)
+        exclusionCount = LineParser.SplitWords(exclusions, excluded)
         lineCount = LineParser.GetColumnCount(text, StringTable2.GetText(37146), lines)
         For n1 As Int32 = 1 To lineCount
             fieldCount = LineParser.SplitFields(lines(n1), fields)
