@@ -22,4 +22,18 @@ Public Class LineParserTests
         Assert.Equal(3, LineParser.GetBlankColumnCount("  1.5 " & vbTab & " x  7 ", fields))
         Assert.Equal("x", fields(2))
     End Sub
+    <Fact>
+    Public Sub MarksInsideTheEnclosedPartsStay()
+        Assert.Equal("a;b[c,d];e", LineParser.ReplaceWithin("a,b[c,d],e", ",", ";", "[", "]"))
+        Assert.Equal("ab[c d]", LineParser.ReplaceOutside("a b [c d]", " ", "[", "]"))
+    End Sub
+
+    <Fact>
+    Public Sub ParseNumbersLeavesOutValuesOutsideTheLimits()
+        Dim values() As Double = Nothing, count As Integer, message As String = Nothing
+        LineParser.ParseNumbers("1;5 x;12", ";", 0, 10, count, values, message)
+        Assert.Equal(2, count)
+        Assert.Equal(5.0, values(2))
+        Assert.Equal("x", message)
+    End Sub
 End Class

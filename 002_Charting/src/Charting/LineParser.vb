@@ -53,6 +53,79 @@ Public Module LineParser
         Return text.Trim()
     End Function
 
+    ''' <summary>
+    ''' The 0-based position of text among the first index names (compared in upper case), given
+    ''' back in index; -1 when none matches.
+    ''' </summary>
+    Public Sub LookupName(ByVal names() As String, ByRef index As Integer, ByVal text As String)
+        Dim count As Integer = index
+        index = -1
+        If names Is Nothing Then Exit Sub
+        For i As Integer = 0 To Math.Min(count, names.Length) - 1
+            If UCase(names(i)) = text Then
+                index = i
+                Exit Sub
+            End If
+        Next
+    End Sub
+
+    ''' <summary>Removes mark wherever it stands outside the parts enclosed by openMark and closeMark.</summary>
+    Public Function ReplaceOutside(ByVal text As String, ByVal mark As String, ByVal openMark As String, ByVal closeMark As String) As String
+        Return ReplaceWithin(text, mark, "", openMark, closeMark)
+    End Function
+
+    ''' <summary>
+    ''' Replaces mark by replacement wherever it stands outside the parts enclosed by openMark and
+    ''' closeMark; the enclosed parts stay as they are.
+    ''' </summary>
+    Public Function ReplaceWithin(ByVal text As String, ByVal mark As String, ByVal replacement As String, ByVal openMark As String, ByVal closeMark As String) As String
+        If String.IsNullOrEmpty(text) OrElse String.IsNullOrEmpty(mark) Then Return text
+        Dim result As New System.Text.StringBuilder
+        Dim inside As Boolean = False
+        Dim pos As Integer = 0
+        Do While pos < text.Length
+            If inside AndAlso closeMark <> "" AndAlso String.CompareOrdinal(text, pos, closeMark, 0, closeMark.Length) = 0 Then
+                inside = False
+                result.Append(closeMark)
+                pos += closeMark.Length
+            ElseIf Not inside AndAlso openMark <> "" AndAlso String.CompareOrdinal(text, pos, openMark, 0, openMark.Length) = 0 Then
+                inside = True
+                result.Append(openMark)
+                pos += openMark.Length
+            ElseIf Not inside AndAlso String.CompareOrdinal(text, pos, mark, 0, mark.Length) = 0 Then
+                result.Append(replacement)
+                pos += mark.Length
+            Else
+                result.Append(text(pos))
+                pos += 1
+            End If
+        Loop
+        Return result.ToString()
+    End Function
+
+    ''' <summary>
+    ''' Reads the numbers of a list split at blanks and at each character of delimiters into
+    ''' values(1..count). Numbers outside minValue..maxValue are left out; an item that is not a
+    ''' number is left out and given back in message.
+    ''' </summary>
+    Public Sub ParseNumbers(ByVal text As String, ByVal delimiters As String, ByVal minValue As Double, ByVal maxValue As Double, ByRef count As Integer, ByRef values() As Double, ByRef message As String)
+        Dim items() As String = If(text, "").Split((" " & ControlChars.Tab & delimiters).ToCharArray(), StringSplitOptions.RemoveEmptyEntries)
+        Dim number As Double
+        count = 0
+        message = ""
+        ReDim values(items.Length)
+        For Each item As String In items
+            If Double.TryParse(item, number) Then
+                If number >= minValue AndAlso number <= maxValue Then
+                    count += 1
+                    values(count) = number
+                End If
+            ElseIf message = "" Then
+                message = item
+            End If
+        Next
+    End Sub
+
     Private Function FillFrom(ByVal parts() As String, ByRef fields() As String) As Integer
         Dim first As String = ""
         If fields IsNot Nothing AndAlso fields.Length > 0 Then first = fields(0)

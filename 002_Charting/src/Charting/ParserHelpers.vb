@@ -80,7 +80,7 @@ Module ParserHelpers
                     ' The name lookup starts from the column count, and the +1 turns the found
                     ' 0-based position into a 1-based variable number.
                     firstVar = ReportSettings.SortColumnIndex
-                    Call LineParser.FU_FindTxt(ReportSettings.ColumnNames, firstVar, UCase(parts(1)))
+                    Call LineParser.LookupName(ReportSettings.ColumnNames, firstVar, UCase(parts(1)))
                     firstVar = firstVar + 1
                 End If
                 lastVar = firstVar
@@ -89,14 +89,14 @@ Module ParserHelpers
                     firstVar = MathHelper.ParseIntegerPart(parts(1))
                 Else
                     firstVar = ReportSettings.SortColumnIndex
-                    Call LineParser.FU_FindTxt(ReportSettings.ColumnNames, firstVar, UCase(parts(1)))
+                    Call LineParser.LookupName(ReportSettings.ColumnNames, firstVar, UCase(parts(1)))
                     firstVar = firstVar + 1
                 End If
                 If IsNumeric(parts(2)) Then
                     lastVar = MathHelper.ParseIntegerPart(parts(2))
                 Else
                     lastVar = ReportSettings.SortColumnIndex
-                    Call LineParser.FU_FindTxt(ReportSettings.ColumnNames, lastVar, UCase(parts(2)))
+                    Call LineParser.LookupName(ReportSettings.ColumnNames, lastVar, UCase(parts(2)))
                     lastVar = lastVar + 1
                 End If
             Case Else
@@ -173,15 +173,15 @@ Module ParserHelpers
         text = FormatHelpers.FU_ReplaceCharInStr2(text, StringTable2.GetText(279486), StringTable2.GetText(318739))
         text = FormatHelpers.FU_ReplaceCharInStr2(text, StringTable2.GetText(328405), StringTable2.GetText(171998))
         text = FormatHelpers.FU_ReplaceCharInStr2(text, StringTable2.GetText(328410), StringTable2.GetText(171998))
-        text = LineParser.FU_DeleteCharOutside(text, StringTable2.GetText(50052), StringTable2.GetText(37187), StringTable2.GetText(36886))
+        text = LineParser.ReplaceOutside(text, StringTable2.GetText(50052), StringTable2.GetText(37187), StringTable2.GetText(36886))
         ' Order matters here. Delimiters outside the bracketed labels are first parked on a
         ' temporary symbol. The ones still left, which are inside labels, become DefaultCode. The
         ' parked ones then become Separator. The two groups therefore end up as different
         ' separators.
-        text = LineParser.FU_ReplaceCharOutside(text, StringTable2.GetText(37146), StringTable2.GetText(328415), StringTable2.GetText(37187), StringTable2.GetText(36886))
-        text = LineParser.FU_ReplaceCharOutside(text, StringTable2.GetText(76844), StringTable2.GetText(328415), StringTable2.GetText(37187), StringTable2.GetText(36886))
-        text = LineParser.FU_ReplaceCharOutside(text, ValueModule.Separator, StringTable2.GetText(328415), StringTable2.GetText(37187), StringTable2.GetText(36886))
-        text = LineParser.FU_ReplaceCharOutside(text, ValueModule.DefaultCode, StringTable2.GetText(328415), StringTable2.GetText(37187), StringTable2.GetText(36886))
+        text = LineParser.ReplaceWithin(text, StringTable2.GetText(37146), StringTable2.GetText(328415), StringTable2.GetText(37187), StringTable2.GetText(36886))
+        text = LineParser.ReplaceWithin(text, StringTable2.GetText(76844), StringTable2.GetText(328415), StringTable2.GetText(37187), StringTable2.GetText(36886))
+        text = LineParser.ReplaceWithin(text, ValueModule.Separator, StringTable2.GetText(328415), StringTable2.GetText(37187), StringTable2.GetText(36886))
+        text = LineParser.ReplaceWithin(text, ValueModule.DefaultCode, StringTable2.GetText(328415), StringTable2.GetText(37187), StringTable2.GetText(36886))
         text = FormatHelpers.FU_ReplaceCharInStr2(text, StringTable2.GetText(37146), ValueModule.DefaultCode)
         text = FormatHelpers.FU_ReplaceCharInStr2(text, StringTable2.GetText(76844), ValueModule.DefaultCode)
         text = FormatHelpers.FU_ReplaceCharInStr2(text, StringTable2.GetText(328415), ValueModule.Separator)
@@ -343,7 +343,7 @@ Module ParserHelpers
                                     ' mode the sub returns with message set and indices only
                                     ' partly filled; otherwise error 33000 is raised carrying
                                     ' message.
-                                    Call LineParser.FU_FindTxt(ReportSettings.ColumnNames, lowerValue, UCase(firstName))
+                                    Call LineParser.LookupName(ReportSettings.ColumnNames, lowerValue, UCase(firstName))
                                     If (lowerValue < 0) Then
                                         message = FormatHelpers.FU_QuoteText(firstName, False) & StringTable2.GetText(1062935)
                                         If (silent) Then Exit Sub
@@ -358,7 +358,7 @@ Module ParserHelpers
                                 Else
                                     lowerValue = maxIndex
                                     secondName = ModelStringOps.FU_CleanName(bounds(1))
-                                    Call LineParser.FU_FindTxt(ReportSettings.ColumnNames, lowerValue, UCase(secondName))
+                                    Call LineParser.LookupName(ReportSettings.ColumnNames, lowerValue, UCase(secondName))
                                     If (lowerValue < 0) Then
                                         message = FormatHelpers.FU_QuoteText(secondName, False) & StringTable2.GetText(1062935)
                                         If (silent) Then Exit Sub
@@ -371,7 +371,7 @@ Module ParserHelpers
                                 Else
                                     upperValue = maxIndex
                                     lastName = ModelStringOps.FU_CleanName(bounds(2))
-                                    Call LineParser.FU_FindTxt(ReportSettings.ColumnNames, upperValue, UCase(lastName))
+                                    Call LineParser.LookupName(ReportSettings.ColumnNames, upperValue, UCase(lastName))
                                     If (upperValue < 0) Then
                                         message = FormatHelpers.FU_QuoteText(lastName, False) & StringTable2.GetText(1062935)
                                         If (silent) Then Exit Sub
