@@ -45,7 +45,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
         Msg2 = ""
         With MySplit
             ' The title below is chosen from SymbolGroups.Grp as it stands after this call.
-            LineParser.FixControlRoot(.Name, Msg1, SymbolGroups.Grp)
+            LineParser.SplitControlName(.Name, Msg1, SymbolGroups.Grp)
         End With
         ' Both branches build the same title: the first text for group 0, the second for the last
         ' group, and otherwise the third text with the group number. For example, group 7 gives

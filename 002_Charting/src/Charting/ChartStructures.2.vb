@@ -18,7 +18,7 @@ Partial Module ChartStructures
 
             ' Eight or fewer parts counts as an empty or older line. In that case no field is read
             ' from it, so a short line never leaves the bar half-parsed.
-            Delim = LineParser.Delimit(c, ReportSettings.BarDelimiter, S)
+            Delim = LineParser.ParseFields(c, ReportSettings.BarDelimiter, S)
             If Delim <= 8 Then
                 ' DefaultFill must be set up before the BasedOn call below, because it is passed
                 ' in there. Otherwise the bar would get a zeroed fill.
@@ -102,7 +102,7 @@ Partial Module ChartStructures
             Dim S() As String = {StringTable2.GetText(2624)}
             Dim Delim, i As Integer
 
-            Delim = LineParser.Delimit(c, ReportSettings.BarWidthDelimiter, S)
+            Delim = LineParser.ParseFields(c, ReportSettings.BarWidthDelimiter, S)
             If Delim <= 4 Then
                 ' Zero is used for every field here, including PercentEmpty. This differs from
                 ' BarType, which falls back to a drawn default.
@@ -346,7 +346,7 @@ Partial Module ChartStructures
             Dim s() As String = {StringTable2.GetText(2624)}
             Dim i, delim As Integer
 
-            delim = LineParser.Delimit(c, ReportSettings.BoxPlotDelimiter, s)
+            delim = LineParser.ParseFields(c, ReportSettings.BoxPlotDelimiter, s)
             ' Seventeen or fewer parts counts as an old or empty line. Every saved field is then
             ' reset by ApplyDefaults(1), not only the missing ones.
             If delim <= 17 Then

@@ -126,6 +126,17 @@ Public Module LineParser
         Next
     End Sub
 
+    ''' <summary>Splits a control name into its text and the number it ends with (0 when none).</summary>
+    Public Sub SplitControlName(ByVal name As String, ByRef root As String, ByRef index As Integer)
+        If name Is Nothing Then name = ""
+        Dim cut As Integer = name.Length
+        Do While cut > 0 AndAlso Char.IsDigit(name(cut - 1))
+            cut -= 1
+        Loop
+        root = name.Substring(0, cut)
+        index = If(cut < name.Length, CInt(name.Substring(cut)), 0)
+    End Sub
+
     Private Function FillFrom(ByVal parts() As String, ByRef fields() As String) As Integer
         Dim first As String = ""
         If fields IsNot Nothing AndAlso fields.Length > 0 Then first = fields(0)
