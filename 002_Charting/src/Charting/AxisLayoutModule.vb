@@ -25,8 +25,8 @@ Partial Module AxisLayoutModule
         Call plot.Initialize()
         Call InitMeta(plot.Meta, plot.PD)
         plot.PD.NumGroups = plotIn.SPL.NumGroups
-        If FileHelpers.NameLength(plotIn.SPL.MetaFileName) Then
-            Call FileHelpers.PrepareFile(plotIn.SPL.MetaFileName)
+        If FileHelpers.TextLength(plotIn.SPL.MetaFileName) Then
+            Call FileHelpers.DeleteFile(plotIn.SPL.MetaFileName)
         End If
         plot.MFName = plotIn.SPL.MetaFileName
         ' When no metafile can be created the routine returns before any label text is built, so

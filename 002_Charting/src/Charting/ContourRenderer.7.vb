@@ -34,7 +34,7 @@ Partial Module ContourRenderer
             ' when the dialog is cancelled. The caller's count and array change through ByRef.
             metaFileCount = metaFileCount + 1
             ReDim Preserve metaFileNames(metaFileCount)
-            metaFileNames(metaFileCount) = FileHelpers.UniqueFileName(StringTable2.GetText(533149), StringTable2.GetText(531842))
+            metaFileNames(metaFileCount) = FileHelpers.MakeMetaFileName(StringTable2.GetText(533149), StringTable2.GetText(531842))
             spParms.MetaFileName = metaFileNames(metaFileCount)
             spParms.EditInteractive = variables(editIndex).Options(0)
             spParms.Formtype = _FormType.ContourPlotFrm

@@ -68,7 +68,7 @@ Friend Sub RenderContour( _
   MakeMeta(e.Meta, e.PlotData)
 
   ' Fix up metafile name
-  If FileHelpers.StringLength(d.SPL.MetaFileName) <> 0 Then
+  If FileHelpers.TextLength(d.SPL.MetaFileName) <> 0 Then
     FileHelpers.ChangeDirIfFirstCharIs(d.SPL.MetaFileName)
   End If
   e.MFName = d.SPL.MetaFileName

@@ -365,7 +365,7 @@ Partial Module ExportHelpers
                 .AutoUpgradeEnabled = True
 
                 ' Set the filename
-                FileHelpers.SplitFileName(mFileName, Directory, ShortFileNameAndExt)
+                FileHelpers.SplitPath(mFileName, Directory, ShortFileNameAndExt)
                 .FileName = ShortFileNameAndExt
 
                 ' If the passed name has no valid folder, the dialog starts in the data directory.
@@ -421,7 +421,7 @@ Partial Module ExportHelpers
                 .OverwritePrompt = True
 
                 ' Set the filename
-                FileHelpers.SplitFileName(mFileName, Directory, ShortFileNameAndExt)
+                FileHelpers.SplitPath(mFileName, Directory, ShortFileNameAndExt)
                 .FileName = ShortFileNameAndExt
 
                 If FileHelpers.IsValidDirectoryPath(Directory) Then

@@ -167,7 +167,7 @@ Partial Friend NotInheritable Class ImportForm
                 MySS = 255
 
                 ' Get the (possibly) Encoded Filename for the title
-                FileHelpers.SplitFname(_filePath, FileDir, FileTitle)
+                FileHelpers.SplitPath(_filePath, FileDir, FileTitle)
 
                 Dim aCB() As Byte
                 ReDim aCB(255)

@@ -183,7 +183,7 @@ Partial Module KMPlotHelpers
             ' numMetaFiles matches its upper bound after each call.
             numMetaFiles = numMetaFiles + 1
             ReDim Preserve metaFileNames(numMetaFiles)
-            metaFileNames(numMetaFiles) = FileHelpers.MakeTempFileName(StringTable2.GetText(531980), StringTable2.GetText(531842))
+            metaFileNames(numMetaFiles) = FileHelpers.MakeMetaFileName(StringTable2.GetText(531980), StringTable2.GetText(531842))
             parms.MetaFileName = metaFileNames(numMetaFiles)
             parms.EditInteractive = variables(editIndex).Values(0)
 

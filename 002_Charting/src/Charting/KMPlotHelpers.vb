@@ -31,8 +31,8 @@ Partial Friend Module KMPlotHelpers
         InitPageSize(L.Meta, L.PD)
 
         'init to blank plot
-        If FileHelpers.NameLength(p.SpInParms.MetaFileName) <> 0 Then
-            FileHelpers.ClearName(p.SpInParms.MetaFileName)
+        If FileHelpers.TextLength(p.SpInParms.MetaFileName) <> 0 Then
+            FileHelpers.DeleteFile(p.SpInParms.MetaFileName)
         End If
         L.MFName = p.SpInParms.MetaFileName
 

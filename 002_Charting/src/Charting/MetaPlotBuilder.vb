@@ -106,7 +106,7 @@ Partial Module MetaPlotBuilder
             ChartAxisHelpers.FinishPage(mode, drawHandle, pictureId, plots(1).Meta.RightEdge, plots(1).Meta.Bottom, pageText)
             Dim folderText = StringTable2.GetText(1018418)
             Dim nameText = StringTable2.GetText(533572)
-            fileName = FileHelpers.BuildFileName(folderText, nameText)
+            fileName = FileHelpers.MakeMetaFileName(folderText, nameText)
             ChartAxisHelpers.SavePicture(pictureId, fileName, plotInput.PictureSizeFlag)
             ' The picture is released right after saving, so only the file name is returned.
             ChartAxisHelpers.ReleasePicture(pictureId)

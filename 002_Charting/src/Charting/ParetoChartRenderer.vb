@@ -60,7 +60,7 @@ Friend Module ParetoChartRenderer
 
         ' An existing non-empty metafile is reset before a new one is created under the same name.
         If FileHelpers.GetLength(source.SPL.MetaFileName) <> 0 Then
-            FileHelpers.ResetFile(source.SPL.MetaFileName)
+            FileHelpers.DeleteFile(source.SPL.MetaFileName)
         End If
 
         chart.MFName = source.SPL.MetaFileName

@@ -100,7 +100,7 @@ Partial Friend NotInheritable Class PlotReportBuilder
 			RichTextHelper.AppendNote(panel.RichTextBox_Notes, "Box Plot " & boxPlot.PlotTitle & " added, item = " & plotCount)
 			' labelsExtra is 1-based and grows by one per plot, so index 0 is never filled.
 			ReDim Preserve labelsExtra(plotCount)
-			labelsExtra(plotCount) = FileHelpers.MakeFileName(Replace(boxPlot.PlotTitle, " added, item = ", ""), "")
+			labelsExtra(plotCount) = FileHelpers.MakeMetaFileName(Replace(boxPlot.PlotTitle, " added, item = ", ""), "")
 			boxPlotIn.SPL.MetaFileName = labelsExtra(plotCount)
 			boxPlotIn.SPL.GraphicsInitType = 2
 			' Only the first plot added can open the dialog; later plots reuse the formula kept in

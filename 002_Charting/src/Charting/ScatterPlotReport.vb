@@ -135,7 +135,7 @@ Namespace Charting
                 ' Preserve keeps the earlier names. For example, NumGraphs 2 becomes 3, and the
                 ' new name goes at index 3.
                 ReDim Preserve GrFiles(NumGraphs)
-                GrFiles(NumGraphs) = FileHelpers.BuildFileName(StringTable2.GetText(1198881), StringTable2.GetText(531476))
+                GrFiles(NumGraphs) = FileHelpers.MakeMetaFileName(StringTable2.GetText(1198881), StringTable2.GetText(531476))
                 ' The file name is stored before cloning, so both the editor's copy and the final
                 ' plot carry it.
                 SPIn.MetaFileName = GrFiles(NumGraphs)

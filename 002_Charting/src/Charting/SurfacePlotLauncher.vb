@@ -51,7 +51,7 @@ Friend NotInheritable Class SurfacePlotLauncher
 			' the new upper bound. Preserve keeps the earlier names.
 			plotCount = plotCount + 1
 			ReDim Preserve metaFileNames(plotCount)
-			metaFileNames(plotCount) = FileHelpers.MakeFileName(StringTable2.GetText(1200650), StringTable2.GetText(531476))
+			metaFileNames(plotCount) = FileHelpers.MakeMetaFileName(StringTable2.GetText(1200650), StringTable2.GetText(531476))
 			sp3saves.MetaFileName = metaFileNames(plotCount)
 			sp3saves.EditInteractive = editInteractive
 
