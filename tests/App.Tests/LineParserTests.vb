@@ -29,11 +29,10 @@ Public Class LineParserTests
     End Sub
 
     <Fact>
-    Public Sub ParseNumbersLeavesOutValuesOutsideTheLimits()
-        Dim values() As Double = Nothing, count As Integer, message As String = Nothing
-        LineParser.ParseNumbers("1;5 x;12", ";", 0, 10, count, values, message)
+    Public Sub NumberListLeavesOutValuesOutsideTheLimitsAndNonNumbers()
+        Dim values() As Double = Nothing
+        Dim count As Integer = LineParser.FU_ReadArrayFromString(0, "1  5 x 12", values, 0, 10)
         Assert.Equal(2, count)
         Assert.Equal(5.0, values(2))
-        Assert.Equal("x", message)
     End Sub
 End Class

@@ -87,7 +87,7 @@ Partial Module ContourRenderer
 
             valueList = plot.CustomContourVals
             delimiters = StringTable2.GetText(509830)
-            LineParser.ParseNumbers(valueList, delimiters, Double.MinValue, Double.MaxValue, valueCount, parsedValues, "")
+            ParserHelpers.ParseDistribution(valueList, delimiters, Double.MinValue, Double.MaxValue, valueCount, parsedValues, "")
 
             ' Every parsed value becomes a level, duplicates included, taken from parsedValues(1)
             ' to parsedValues(valueCount).
@@ -457,7 +457,7 @@ Partial Module ContourRenderer
 
             labelList = plot.GradientLegend.LabelList
             delimiters = StringTable2.GetText(509830)
-            LineParser.ParseNumbers(labelList, delimiters, Double.MinValue, Double.MaxValue, valueCount, parsedValues, parseText)
+            ParserHelpers.ParseDistribution(labelList, delimiters, Double.MinValue, Double.MaxValue, valueCount, parsedValues, parseText)
 
             labelCount = valueCount
             ReDim sortOrder(labelCount)

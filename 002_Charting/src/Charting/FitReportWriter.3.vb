@@ -207,7 +207,7 @@ Partial Friend NotInheritable Class FitReportWriter
         ' *  Get the percentiles and make z values for plots.
         ' *
         ' ******************************************************************************************************************
-        d.NumPercentiles = LineParser.ParseNumbers(1, CStr(Cells(66).Values(0)), d.Percentile, 0.00000000000001R, 99.999999999999R)
+        d.NumPercentiles = ParserHelpers.ParseDistribution(1, CStr(Cells(66).Values(0)), d.Percentile, 0.00000000000001R, 99.999999999999R)
         ReDim d.FPT.Z(d.NumPercentiles), d.FPTs.Z(d.NumPercentiles)
         Dim c As Integer
         For c = 1 To d.NumPercentiles

@@ -145,7 +145,7 @@ Namespace Charting
 
             ' Percentiles are accepted between 1e-14 and 99.999999999999. Each one is divided by
             ' 100 before conversion, for example 95 becomes 0.95.
-            d.NumPercentiles = LineParser.ParsePercentiles(1, _settingCells(66).Values(0), d.Percentile, 1.0E-14, 99.999999999999)
+            d.NumPercentiles = LineParser.FU_ReadArrayFromString(1, _settingCells(66).Values(0), d.Percentile, 1.0E-14, 99.999999999999)
             ReDim d.FPT.Z(d.NumPercentiles) : ReDim d.FPTs.Z(d.NumPercentiles)
             For Px As Integer = 1 To d.NumPercentiles : d.FPT.Z(Px) = MathHelper2.ToAbsoluteValue(d.Percentile(Px) / 100.0#) : d.FPTs.Z(Px) = d.FPT.Z(Px) : Next
 

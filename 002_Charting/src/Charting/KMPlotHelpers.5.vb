@@ -34,7 +34,7 @@ Partial Module KMPlotHelpers
 
 						' The limits span nearly the full Double range, so no parsed value is
 						' rejected for its size.
-						LineParser.ParseNumbers(plot.XRefValsLine.Txt, StringTable2.GetText(509830), -1.7E+308, 1.7E+308, refCount, refValues, parseMessage)
+						ParserHelpers.ParseDistribution(plot.XRefValsLine.Txt, StringTable2.GetText(509830), -1.7E+308, 1.7E+308, refCount, refValues, parseMessage)
 
 						' Trims the parsed values to a 1-based list of refCount entries; index 0
 						' is not read. With refCount zero nothing is drawn.
@@ -128,7 +128,7 @@ Partial Module KMPlotHelpers
 
 					If Trim(plot.YRefValsLine.Txt) <> "" Then
 
-						LineParser.ParseNumbers(plot.YRefValsLine.Txt, StringTable2.GetText(509830), -1.7E+308, 1.7E+308, refCount, refValues, parseMessage)
+						ParserHelpers.ParseDistribution(plot.YRefValsLine.Txt, StringTable2.GetText(509830), -1.7E+308, 1.7E+308, refCount, refValues, parseMessage)
 
 						ReDim Preserve refValues(refCount)
 

@@ -104,27 +104,24 @@ Public Module LineParser
     End Function
 
     ''' <summary>
-    ''' Reads the numbers of a list split at blanks and at each character of delimiters into
-    ''' values(1..count). Numbers outside minValue..maxValue are left out; an item that is not a
-    ''' number is left out and given back in message.
+    ''' Reads a list of numbers, split at blanks, tabs and the list separator of the culture, into
+    ''' values(1..count) and returns count. Numbers outside minValue..maxValue and items that are no
+    ''' number are left out. The callers pass 0 or 1 as kind; both read the same way.
     ''' </summary>
-    Public Sub ParseNumbers(ByVal text As String, ByVal delimiters As String, ByVal minValue As Double, ByVal maxValue As Double, ByRef count As Integer, ByRef values() As Double, ByRef message As String)
-        Dim items() As String = If(text, "").Split((" " & ControlChars.Tab & delimiters).ToCharArray(), StringSplitOptions.RemoveEmptyEntries)
+    Public Function FU_ReadArrayFromString(ByVal kind As Integer, ByVal text As String, ByRef values() As Double, ByVal minValue As Double, ByVal maxValue As Double) As Integer
+        Dim separators As String = " " & ControlChars.Tab & Globalization.CultureInfo.CurrentCulture.TextInfo.ListSeparator
+        Dim items() As String = If(text, "").Split(separators.ToCharArray(), StringSplitOptions.RemoveEmptyEntries)
         Dim number As Double
-        count = 0
-        message = ""
+        Dim count As Integer = 0
         ReDim values(items.Length)
         For Each item As String In items
-            If Double.TryParse(item, number) Then
-                If number >= minValue AndAlso number <= maxValue Then
-                    count += 1
-                    values(count) = number
-                End If
-            ElseIf message = "" Then
-                message = item
+            If Double.TryParse(item, number) AndAlso number >= minValue AndAlso number <= maxValue Then
+                count += 1
+                values(count) = number
             End If
         Next
-    End Sub
+        Return count
+    End Function
 
     ''' <summary>Splits a control name into its text and the number it ends with (0 when none).</summary>
     Public Sub SplitControlName(ByVal name As String, ByRef root As String, ByRef index As Integer)

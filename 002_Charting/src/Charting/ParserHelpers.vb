@@ -196,7 +196,7 @@ Module ParserHelpers
         If (InStr(text, ValueModule.DefaultCode) > 0) Then
             partCount = LineParser.GetColumnCount(text, ValueModule.DefaultCode, parts)
         Else
-            partCount = LineParser.FU_ReadStrings2(text, parts)
+            partCount = LineParser.SplitWords(text, parts)
         End If
         factorCount = 0
         ' A zero column count is replaced by 256 and written back into the shared ReportSettings,
@@ -325,7 +325,7 @@ Module ParserHelpers
                 If (InStr(text, ValueModule.DefaultCode) > 0) Then
                     partCount = LineParser.GetColumnCount(text, ValueModule.DefaultCode, parts)
                 Else
-                    partCount = LineParser.FU_ReadStrings2(text, parts)
+                    partCount = LineParser.SplitWords(text, parts)
                 End If
                 indexCount = 0
                 For index = 1 To partCount
@@ -720,7 +720,7 @@ Module ParserHelpers
         text = Trim(titleText)
         If (Len(text) = 0) Then text = defaultTitle
         Dim words(2) As String
-        title.N = LineParser.FU_ReadStrings2(text, words)
+        title.N = LineParser.SplitWords(text, words)
         Select Case title.N
             Case 0 : title.N = 1 : title.Label = "" : title.Word1 = "" : title.Word2 = ""
             Case 1 : title.Label = text : title.Word2 = text
