@@ -35,4 +35,11 @@ Public Class LineParserTests
         Assert.Equal(2, count)
         Assert.Equal(5.0, values(2))
     End Sub
+    <Fact>
+    Public Sub FixedPositionRecordsAreReadableBeyondTheCount()
+        Dim words() As String = Nothing
+        Assert.Equal(2, LineParser.RemoveWords3("a,b", ",", words, 8, 1))
+        Assert.Equal("b", words(2))
+        Assert.Equal("", words(8))
+    End Sub
 End Class

@@ -656,7 +656,7 @@ FinishFit:
                 vname = UCase(Trim(CStr(rc(lvr2).Values(0))))
 
                 'Get lower, starting, and upper values, if given.
-                nc = LineParser.IDCode(vname, fields)
+                nc = LineParser.SplitWords(vname, fields)
 
                 ' Exactly three fields are required: lower, start and upper.
                 If nc <> 3 Then

@@ -25,6 +25,24 @@ Public Module LineParser
         Return ParseFields(text, separator, fields)
     End Function
 
+    ''' <summary>
+    ''' ParseFields for fixed-position records: the array is made at least minUpper long (the slots
+    ''' no part reaches are empty), so fixed positions can be read without checking the count, and
+    ''' the parts start at firstIndex.
+    ''' </summary>
+    Public Function RemoveWords3(ByVal text As String, ByVal separator As String, ByRef fields() As String, ByVal minUpper As Integer, ByVal firstIndex As Integer) As Integer
+        Dim parts() As String = Nothing
+        Dim count As Integer = ParseFields(text, separator, parts)
+        ReDim fields(Math.Max(minUpper, count + firstIndex - 1))
+        For i As Integer = 0 To fields.Length - 1
+            fields(i) = ""
+        Next
+        For i As Integer = 1 To count
+            fields(firstIndex + i - 1) = parts(i)
+        Next
+        Return count
+    End Function
+
     ''' <summary>Splits at each blank; blanks side by side give empty fields.</summary>
     Public Function SplitFields(ByVal text As String, ByRef fields() As String) As Integer
         Return ParseFields(text, " ", fields)
