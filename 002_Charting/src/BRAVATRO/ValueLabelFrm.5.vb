@@ -50,7 +50,7 @@ Partial Public NotInheritable Class ValueLabelFrm
 			ReportSettings.VlcDlg.FileName = ""
 			' Display the Open dialog box
 			If ReportSettings.VlcDlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-				FileName = LineParser.JustFile(ReportSettings.VlcDlg.FileName)
+				FileName = LineParser.CleanText(ReportSettings.VlcDlg.FileName)
 				ExportHelpers.FillFileInfo(FileName, InfoString, StringTable2.GetText(173115))
 				ExportHelpers.Get_VLC(File_Info, FileName, Reason)
 				' Reason set means Get_VLC failed, and the read-error message is shown.
