@@ -175,7 +175,7 @@ Friend NotInheritable Class DataFile
     End Function
 
     Friend Function AtEndOfFile() As Boolean
-        If _textReader IsNot Nothing Then Return _textReader.Peek() < 0
+        If _format = FileHelpers.StorageFormat.TextInput Then Return _textReader.Peek() < 0
         Return _stream.Position >= _stream.Length
     End Function
 
@@ -189,8 +189,8 @@ Friend NotInheritable Class DataFile
 
     ''' <summary>The length of the open file in bytes.</summary>
     Friend Function GetLength() As Long
-        If _textReader IsNot Nothing Then Return _textReader.BaseStream.Length
-        If _textWriter IsNot Nothing Then Return _textWriter.BaseStream.Length
+        If _format = FileHelpers.StorageFormat.TextInput Then Return _textReader.BaseStream.Length
+        If _format = FileHelpers.StorageFormat.TextOutput Then Return _textWriter.BaseStream.Length
         Return _stream.Length
     End Function
 
@@ -207,42 +207,42 @@ Friend NotInheritable Class DataFile
     End Function
 
     Friend Function ReadByte() As Byte
-        If _binaryReader IsNot Nothing Then Return _binaryReader.ReadByte()
+        If _format = FileHelpers.StorageFormat.BinaryInput Then Return _binaryReader.ReadByte()
         Return CByte(ReadNumber())
     End Function
 
     Friend Function ReadShort() As Short
-        If _binaryReader IsNot Nothing Then Return _binaryReader.ReadInt16()
+        If _format = FileHelpers.StorageFormat.BinaryInput Then Return _binaryReader.ReadInt16()
         Return CShort(ReadNumber())
     End Function
 
     Friend Function ReadInteger() As Integer
-        If _binaryReader IsNot Nothing Then Return _binaryReader.ReadInt32()
+        If _format = FileHelpers.StorageFormat.BinaryInput Then Return _binaryReader.ReadInt32()
         Return CInt(ReadNumber())
     End Function
 
     Friend Function ReadLong() As Long
-        If _binaryReader IsNot Nothing Then Return _binaryReader.ReadInt64()
+        If _format = FileHelpers.StorageFormat.BinaryInput Then Return _binaryReader.ReadInt64()
         Return CLng(ReadNumber())
     End Function
 
     Friend Function ReadSingle() As Single
-        If _binaryReader IsNot Nothing Then Return _binaryReader.ReadSingle()
+        If _format = FileHelpers.StorageFormat.BinaryInput Then Return _binaryReader.ReadSingle()
         Return CSng(ReadNumber())
     End Function
 
     Friend Function ReadDouble() As Double
-        If _binaryReader IsNot Nothing Then Return _binaryReader.ReadDouble()
+        If _format = FileHelpers.StorageFormat.BinaryInput Then Return _binaryReader.ReadDouble()
         Return ReadNumber()
     End Function
 
     Friend Function ReadBoolean() As Boolean
-        If _binaryReader IsNot Nothing Then Return _binaryReader.ReadBoolean()
+        If _format = FileHelpers.StorageFormat.BinaryInput Then Return _binaryReader.ReadBoolean()
         Return CBool(ReadItem())
     End Function
 
     Friend Function ReadString() As String
-        If _binaryReader IsNot Nothing Then Return _binaryReader.ReadString()
+        If _format = FileHelpers.StorageFormat.BinaryInput Then Return _binaryReader.ReadString()
         Return CStr(ReadItem())
     End Function
 
