@@ -38,7 +38,7 @@ Partial Public NotInheritable Class GridForm
                 End If
 
             End If
-            If FileHelpers.CheckFileExist(Fn) <> 0 Then
+            If FileHelpers.FileExists(Fn) <> 0 Then
 
                 ' For this ending the macro recorder opens the file. It exits early, so the focus
                 ' steps are repeated here and the getting-started window is skipped.

@@ -241,7 +241,7 @@ Partial Public NotInheritable Class GridForm
                     End If
 
                     ' An empty name shows a message and leaves CurrentFile unchanged.
-                    If (FileHelpers.GetLength(fileName) <> 0) Then
+                    If (FileHelpers.TextLength(fileName) <> 0) Then
                         ' Each load starts from a clone of DefaultFile, not from the previous
                         ' CurrentFile.
                         CurrentFile = CType(DefaultFile.Clone(), ImportSettings.FileInfoType)
@@ -312,7 +312,7 @@ Partial Public NotInheritable Class GridForm
                     Dim DataForm As New ExampleLoadFrm
 
                     If (DataForm.ShowDialog() = System.Windows.Forms.DialogResult.OK) Then
-                        If (FileHelpers.GetLength(DataForm.Selection) <> 0) Then
+                        If (FileHelpers.TextLength(DataForm.Selection) <> 0) Then
                             CurrentFile = CType(DefaultFile.Clone(), ImportSettings.FileInfoType)
 
                             CurrentFile.IsExample = True

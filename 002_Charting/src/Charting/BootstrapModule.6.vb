@@ -351,7 +351,7 @@ Partial Module BootstrapModule
             ' plot's file.
             NumPlots += 1
             ReDim Preserve SWmfName(NumPlots)
-            SWmfName(NumPlots) = FileHelpers.GetWmf(StringTable2.GetText(834775), StringTable2.GetText(531842))
+            SWmfName(NumPlots) = FileHelpers.MakeMetaFileName(StringTable2.GetText(834775), StringTable2.GetText(531842))
             SP.MetaFileName = SWmfName(NumPlots)
 
             ' The dialog appears only when interactive editing is on and report colors were not

@@ -26,7 +26,7 @@ Partial Module BoxPlotModule
 			' Preserve keeps the file names of earlier graphs. Slots run from 1, so element 0 is
 			' never filled by this routine.
 			ReDim Preserve OutMetaFiles(OutNumGraphs)
-			OutMetaFiles(OutNumGraphs) = FileHelpers.NextGraphFileName(StringTable2.GetText(532036), "Temp")
+			OutMetaFiles(OutNumGraphs) = FileHelpers.MakeMetaFileName(StringTable2.GetText(532036), "Temp")
 			SPInStruc.SPL.MetaFileName = OutMetaFiles(OutNumGraphs)
 
 			' The dialog appears only when interactive editing is requested and the report is not

@@ -54,13 +54,13 @@ Partial Module FileHelpers
 
     ''' <summary>
     ''' A new file name for a chart's metafile in the temporary folder: the base name with the
-    ''' first number whose file does not exist yet, and the given extension (if any).
+    ''' first number whose file does not exist yet, and the suffix (an extension or a tag).
     ''' </summary>
-    Public Function MakeMetaFileName(ByVal baseName As String, ByVal extension As String) As String
+    Public Function MakeMetaFileName(ByVal baseName As String, ByVal suffix As String) As String
         Dim number As Integer = 1
         Dim fileName As String
         Do
-            fileName = IO.Path.Combine(IO.Path.GetTempPath(), baseName & number & If(extension = "", "", "." & extension))
+            fileName = IO.Path.Combine(IO.Path.GetTempPath(), baseName & number & suffix)
             number += 1
         Loop While FileExists(fileName)
         Return fileName

@@ -59,7 +59,7 @@ Friend Module ParetoChartRenderer
         source = CType(input.Clone, BoxPlotModule.BoxPlotInStructure)
 
         ' An existing non-empty metafile is reset before a new one is created under the same name.
-        If FileHelpers.GetLength(source.SPL.MetaFileName) <> 0 Then
+        If FileHelpers.TextLength(source.SPL.MetaFileName) <> 0 Then
             FileHelpers.DeleteFile(source.SPL.MetaFileName)
         End If
 
