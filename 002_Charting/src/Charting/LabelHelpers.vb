@@ -150,7 +150,7 @@ Partial Module LabelHelpers
                 Dim FName As String
 
                 If ValueLabel <> "" Then
-                    FileHelpers.SplitLine(ValueLabel, OpFldV1, OpFldV2)
+                    FileHelpers.SplitPath(ValueLabel, OpFldV1, OpFldV2)
                     ' With an empty first field, the file is looked up in the report layout
                     ' directory, or in the application directory when that is not set.
                     If (OpFldV1 = "") Then
