@@ -1,5 +1,4 @@
 using System;
-using Extreme.Mathematics.Generic.Meta;
 using Extreme.Mathematics.Generic.LinearAlgebra;
 using Extreme.Collections;
 using System.Collections.Generic;

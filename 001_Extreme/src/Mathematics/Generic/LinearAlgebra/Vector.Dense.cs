@@ -6,8 +6,6 @@ using System.Runtime.Serialization;
 using System.Security.Permissions;
 
 using Extreme.Collections;
-using Extreme.Combinatorics;
-using Extreme.DataAnalysis;
 using Extreme.Statistics;
 
 namespace Extreme.Mathematics.Generic.LinearAlgebra
