@@ -139,6 +139,14 @@ namespace Extreme.Mathematics
         public bool IsStoredInLowerTriangle { get { return StorageTriangle == MatrixTriangle.Lower; } }
 
         /// <summary>
+        /// Returns these attributes with missing-value checking turned on or off.
+        /// </summary>
+        internal ArrayAttributes O(bool checkForMissingValues)
+        {
+            return new ArrayAttributes(checkForMissingValues ? bits | Bits.MissingValues : bits & ~Bits.MissingValues);
+        }
+
+        /// <summary>
         /// Returns the attributes of an object made with the given intent from the storage of an
         /// object with these attributes: a copy owns its storage and is writable; a writable view
         /// shares the storage; a read-only view shares it and cannot be written.

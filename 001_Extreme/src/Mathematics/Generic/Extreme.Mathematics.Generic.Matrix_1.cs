@@ -523,7 +523,7 @@ namespace Extreme.Mathematics.Generic
 
             // When this matrix's options say missing values are not tracked, no element is
             // inspected, and the copy is returned with only its flag cleared.
-            if (O.CheckForMissingValues)
+            if (Attributes.CheckForMissingValues)
             {
                 for (int r = 0; r < RowCount; r++)
                     for (int c = 0; c < ColumnCount; c++)
@@ -537,7 +537,7 @@ namespace Extreme.Mathematics.Generic
 
             // After filling, the result is marked as not needing missing-value checks, so later
             // calls on it skip the scan.
-            result.O = result.O.O(false);
+            result.Attributes = result.Attributes.O(false);
 
             return result;
         }
@@ -587,7 +587,7 @@ namespace Extreme.Mathematics.Generic
 
             // Unlike the scalar overload, this early return leaves the result's missing-value flag
             // as it was.
-            if (!this.O.CheckForMissingValues)
+            if (!this.Attributes.CheckForMissingValues)
                 return result;
 
 			int i;
@@ -673,7 +673,7 @@ namespace Extreme.Mathematics.Generic
 
             // Without missing-value tracking there is nothing to fill, so the plain copy is
             // returned.
-            if (!this.O.CheckForMissingValues)
+            if (!this.Attributes.CheckForMissingValues)
                 return result;
 
 			switch (dimension)

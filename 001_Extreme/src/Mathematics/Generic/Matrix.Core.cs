@@ -1324,6 +1324,14 @@ namespace Extreme.Mathematics.Generic
         }
 
         /// <summary>
+        /// Gives the matrix the given row and column labels.
+        /// </summary>
+        internal Matrix<T> YF(IIndex rowIndex, IIndex columnIndex)
+        {
+            return FinishResult(metaData.ReplaceIndices(rowIndex, columnIndex));
+        }
+
+        /// <summary>
         /// Copies the matrix to <paramref name="destination"/> or, when it is <c>null</c>, to a
         /// new matrix made with the cloning method.
         /// </summary>

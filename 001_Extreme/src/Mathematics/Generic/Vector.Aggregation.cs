@@ -27,5 +27,71 @@ namespace Extreme.Mathematics.Generic
         {
             get { return ElementType<T>.MissingValue; }
         }
+
+        /// <summary>
+        /// Copies this vector into <paramref name="result"/> (a new vector when it is null) and
+        /// replaces each missing element there with <paramref name="value"/>.
+        /// </summary>
+        public Vector<T> FillMissingValuesInto(T value, Vector<T> result)
+        {
+            if (result == null)
+            {
+                result = Clone();
+            }
+            else
+            {
+                result.EnsureWritable();
+                CopyTo(result);
+            }
+            if (!Attributes.CheckForMissingValues)
+                return result;
+            for (int i = 0; i < Length; i++)
+            {
+                if (IsMissing(i))
+                    result.SetValue(value, i);
+            }
+            return result;
+        }
+
+        /// <summary>
+        /// Copies this vector into <paramref name="result"/> (a new vector when it is null) and
+        /// replaces each missing element there with the nearest value that is not missing before
+        /// it (<see cref="Extreme.Collections.Direction.Forward"/>) or after it (<see cref="Extreme.Collections.Direction.Backward"/>).
+        /// At most <paramref name="limit"/> elements are replaced; an element with no such value
+        /// stays missing.
+        /// </summary>
+        public Vector<T> FillMissingValuesInto(Extreme.Collections.Direction direction, Vector<T> result, int limit)
+        {
+            if (result == null)
+            {
+                result = Clone();
+            }
+            else
+            {
+                result.EnsureWritable();
+                CopyTo(result);
+            }
+            if (!Attributes.CheckForMissingValues)
+                return result;
+            bool forward = direction == Extreme.Collections.Direction.Forward;
+            int step = forward ? 1 : -1;
+            bool haveValue = false;
+            T last = default(T);
+            int count = 0;
+            for (int i = forward ? 0 : Length - 1; i >= 0 && i < Length && count < limit; i += step)
+            {
+                if (!IsMissing(i))
+                {
+                    last = GetValue(i);
+                    haveValue = true;
+                }
+                else if (haveValue)
+                {
+                    result.SetValue(last, i);
+                    count++;
+                }
+            }
+            return result;
+        }
     }
 }
