@@ -1324,6 +1324,31 @@ namespace Extreme.Mathematics.Generic
         }
 
         /// <summary>
+        /// Applies the aggregator to each column: one value per column, labelled with the column
+        /// labels.
+        /// </summary>
+        public Vector<U> AggregateColumns<U>(AggregatorGroup<U> aggregator)
+        {
+            var result = Vector<U>.Create(ColumnCount);
+            for (int c = 0; c < ColumnCount; c++)
+                result.SetValue(aggregator.Aggregate<T>(GetColumn(c)), c);
+            result.Index = ColumnIndex;
+            return result;
+        }
+
+        /// <summary>
+        /// Applies the aggregator to each row: one value per row, labelled with the row labels.
+        /// </summary>
+        public Vector<U> AggregateRows<U>(AggregatorGroup<U> aggregator)
+        {
+            var result = Vector<U>.Create(RowCount);
+            for (int r = 0; r < RowCount; r++)
+                result.SetValue(aggregator.Aggregate<T>(GetRow(r)), r);
+            result.Index = RowIndex;
+            return result;
+        }
+
+        /// <summary>
         /// Gives the matrix the given row and column labels.
         /// </summary>
         internal Matrix<T> YF(IIndex rowIndex, IIndex columnIndex)

@@ -664,7 +664,7 @@ namespace Extreme.Mathematics.Generic
             }
 
             // Set the properties of the result.
-            returnValue.Index = RowIndex;
+            returnValue.Index = ColumnIndex;
 
             return returnValue;
         }
@@ -715,7 +715,7 @@ namespace Extreme.Mathematics.Generic
             }
 
             // Set the properties of the result.
-            returnValue.Index = ColumnIndex;
+            returnValue.Index = RowIndex;
 
             return returnValue;
 
