@@ -26,7 +26,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 		/// same column. With upperBandwidth 2, element (1, 3) sits in band row 0, column 3, and the
 		/// main diagonal is band row 2.
 		/// </summary>
-		private DiagonallyStoredMatrix<double> storage;
+		private Extreme.Mathematics.Generic.LinearAlgebra.BandStorage<double> storage;
 		/// <summary>
 		/// Number of subdiagonals kept. After clamping it is at most rowCount - 1.
 		/// </summary>
@@ -82,7 +82,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 			// For a 3x3 matrix, lowerBandwidth 5 becomes 2.
 			this.lowerBandwidth = Math.Min(rowCount - 1, lowerBandwidth);
 			this.upperBandwidth = Math.Min(columnCount - 1, upperBandwidth);
-			storage = new DiagonallyStoredMatrix<double>(columnCount, 
+			storage = new Extreme.Mathematics.Generic.LinearAlgebra.BandStorage<double>(columnCount, 
 				lowerBandwidth, upperBandwidth, allocateForLUDecomposition);
 
 			// The structure is derived from the clamped bandwidths, so this call must come after
@@ -121,7 +121,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 			}
 			else throw new ArgumentOutOfRangeException("triangleMode");
 
-			storage = new DiagonallyStoredMatrix<double>(columnCount,
+			storage = new Extreme.Mathematics.Generic.LinearAlgebra.BandStorage<double>(columnCount,
 				lowerBandwidth, upperBandwidth, false);
 
 			this.triangleMode = triangleMode;
@@ -147,14 +147,14 @@ namespace Extreme.Mathematics.LinearAlgebra
 			{
 				structure = MatrixStructure.UpperTriangular;
 				upperBandwidth = bandwidth;
-				storage = new DiagonallyStoredMatrix<double>(bandwidth, source);
+				storage = new Extreme.Mathematics.Generic.LinearAlgebra.BandStorage<double>(bandwidth, source);
 			}
 			else
 			{
 				structure = MatrixStructure.LowerTriangular;
 				lowerBandwidth = bandwidth;
 				// For a lower band the diagonal is band row 0, because the upper bandwidth is 0.
-				storage = new DiagonallyStoredMatrix<double>(0, source);
+				storage = new Extreme.Mathematics.Generic.LinearAlgebra.BandStorage<double>(0, source);
 			}
 		}
 
@@ -183,7 +183,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 			// Symmetric band: the lower and upper bandwidths are equal. Only the upper half and
 			// the diagonal are stored, in upperBandwidth + 1 band rows.
 			lowerBandwidth = upperBandwidth = Math.Min(rowCount - 1, bandwidth);
-			storage = new DiagonallyStoredMatrix<double>(this.columnCount,
+			storage = new Extreme.Mathematics.Generic.LinearAlgebra.BandStorage<double>(this.columnCount,
 				upperBandwidth, 0, false);
 			// Upper is the stored half. GetValue and SetValue swap indices of lower elements onto
 			// it.
@@ -202,7 +202,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 		{
 			this.lowerBandwidth = Math.Min(rowCount - 1, lowerBandwidth);
 			this.upperBandwidth = Math.Min(columnCount - 1, upperBandwidth);
-			storage = new DiagonallyStoredMatrix<double>(
+			storage = new Extreme.Mathematics.Generic.LinearAlgebra.BandStorage<double>(
 				this.upperBandwidth, source, offset, offdiagonal);
 
 			FinishConstruction();
@@ -216,7 +216,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 			this.upperBandwidth = Math.Min(columnCount - 1, upperBandwidth);
 			// Shares source storage. The band origin is taken from the upperBandwidth argument as
 			// passed, before clamping.
-			storage = new DiagonallyStoredMatrix<double>(upperBandwidth, source);
+			storage = new Extreme.Mathematics.Generic.LinearAlgebra.BandStorage<double>(upperBandwidth, source);
 
 			FinishConstruction();
 		}
@@ -247,7 +247,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 
 			double[] source = (double[])info.GetValue("values", typeof(double[]));
 
-			storage = new DiagonallyStoredMatrix<double>(
+			storage = new Extreme.Mathematics.Generic.LinearAlgebra.BandStorage<double>(
 				upperBandwidth, source, offset, offdiagonal);
 		}
 
@@ -594,10 +594,10 @@ namespace Extreme.Mathematics.LinearAlgebra
 
 				// Start of the main diagonal in band storage (band row upperBandwidth, first
 				// column).
-				int from1 = storage.Array.Offset + upperBandwidth * storage.Array.LeadingDimension;
-				int from2 = storage.Array.Offset + upperBandwidth + LowerBandwidth;
+				int from1 = storage.Data.Offset + upperBandwidth * storage.Data.LeadingDimension;
+				int from2 = storage.Data.Offset + upperBandwidth + LowerBandwidth;
 
-				double[] source = storage.Array.Values;
+				double[] source = storage.Data.Values;
 
 				for (int offdiagonal = 1; offdiagonal <= LowerBandwidth; offdiagonal++)
 				{
@@ -730,8 +730,8 @@ namespace Extreme.Mathematics.LinearAlgebra
 			BandMatrix result = new BandMatrix(rowCount, columnCount, 
 				lowerBandwidth, upperBandwidth, allocateForLUDecomposition);
 
-			Array2D<double> source = storage.Array;
-			Array2D<double> destination = result.storage.Array;
+			Array2D<double> source = storage.Data;
+			Array2D<double> destination = result.storage.Data;
 			LinearAlgebraOperations<double, DoubleComplex> implementation = 
 				CoreImplementations.LinearAlgebra;
 
@@ -796,7 +796,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 
 			if (leftOffset > 0)
 			{
-				ArraySlice<double> bandStorage = storage.RowAt(row, firstPossibleValue);
+				ArraySlice<double> bandStorage = storage.RowSlice(row, firstPossibleValue);
 
 				rightOffset = Math.Max(rightOffset, 0);
 
@@ -808,7 +808,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 			}
 			else
 			{
-				ArraySlice<double> bandStorage = storage.RowAt(row, startColumn);
+				ArraySlice<double> bandStorage = storage.RowSlice(row, startColumn);
 
 				if (rightOffset > 0)
 				{
@@ -847,7 +847,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 			if (topOffset > 0)
 			{
 
-				ArraySlice<double> bandStorage = storage.ColumnAt(firstPossibleValue, column);
+				ArraySlice<double> bandStorage = storage.ColumnSlice(firstPossibleValue, column);
 
 				return new BandVector(length, topOffset,
 					length - bottomOffset - 1, bandStorage.Values,
@@ -855,7 +855,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 			}
 			else
 			{
-				ArraySlice<double> bandStorage = storage.ColumnAt(startRow, column);
+				ArraySlice<double> bandStorage = storage.ColumnSlice(startRow, column);
 
 				if (bottomOffset > 0)
 				{
@@ -1027,7 +1027,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 			if (this.diagonalMode == MatrixDiagonal.UnitDiagonal && row == upperBandwidth)
 				return 1;
 			else
-				return storage.Array[row, column];
+				return storage.Data[row, column];
 		}
 
 		/// <summary>
@@ -1057,7 +1057,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 				throw new ComponentReadOnlyException();
 
 			// Band row upperBandwidth - diagonal is the same mapping GetValue uses.
-			storage.Array.Values[storage.Array.GetIndex(upperBandwidth - diagonal, column)] = value;
+			storage.Data.Values[storage.Data.GetIndex(upperBandwidth - diagonal, column)] = value;
 		}
 
 		/// <summary>
@@ -1087,7 +1087,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 						break;
 					// The symmetric case clears only the stored upper half and the diagonal of
 					// each column.
-					ArraySlice<double> bandStorage = storage.ColumnAt(
+					ArraySlice<double> bandStorage = storage.ColumnSlice(
 						firstRow + upperBandwidth, j);
 
 					Array.Clear(bandStorage.Values,
@@ -1104,7 +1104,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 					int bandRows = lastRow - firstRow;
 					if (bandRows == 0)
 						break;
-					ArraySlice<double> bandStorage = storage.ColumnAt(
+					ArraySlice<double> bandStorage = storage.ColumnSlice(
 						firstRow, j);
 
 					Array.Clear(bandStorage.Values,
@@ -1175,7 +1175,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 					rowCount, columnCount,
 					LowerBandwidth, upperBandwidth,
 					alpha,
-					storage.Array,
+					storage.Data,
 					denseVector.Storage,
 					beta, resultVector.Storage);
 			}
@@ -1200,7 +1200,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 				CoreImplementations.LinearAlgebra.
 					BandTriangularMultiplyInPlace(triangleMode,
 						trans, diagonalMode, rowCount,
-						Bandwidth, storage.Array,
+						Bandwidth, storage.Data,
 						denseVector.Storage);
 
 				if (beta != 0d)
@@ -1220,7 +1220,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 					rowCount,
 					LowerBandwidth,
 					alpha,
-					storage.Array,
+					storage.Data,
 					denseVector.Storage,
 					beta,
 					resultVector.Storage);
@@ -1245,15 +1245,15 @@ namespace Extreme.Mathematics.LinearAlgebra
 				// Symmetric output: the stored diagonal goes to diagonal 0, and each stored
 				// superdiagonal is written to both diagonal +k and diagonal -k.
 				implementation.Copy(rowCount,
-					storage.Array.Row(UpperBandwidth),
+					storage.Data.Row(UpperBandwidth),
 					result.Diagonal(0));
 				for (int offdiagonal = 1; offdiagonal <= UpperBandwidth; offdiagonal++)
 				{
 					implementation.Copy(rowCount - offdiagonal,
-						storage.Array.RowFrom(UpperBandwidth - offdiagonal, offdiagonal),
+						storage.Data.RowFrom(UpperBandwidth - offdiagonal, offdiagonal),
 						result.Diagonal(offdiagonal));
 					implementation.Copy(rowCount - offdiagonal,
-						storage.Array.RowFrom(UpperBandwidth - offdiagonal, offdiagonal),
+						storage.Data.RowFrom(UpperBandwidth - offdiagonal, offdiagonal),
 						result.Diagonal(-offdiagonal));
 				}
 			}
@@ -1287,7 +1287,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 						if (bandRows == 0)
 							break;
 						implementation.Copy(bandRows,
-							storage.ColumnAt(firstRow, j),
+							storage.ColumnSlice(firstRow, j),
 							result.ColumnFrom(firstRow, j));
 					}
 				}
@@ -1301,7 +1301,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 
 						implementation.Copy(
 							TotalBandwidth - first - Math.Max(j - (rowCount - 1 - LowerBandwidth), 0),
-							storage.Array.ColumnFrom(first, j),
+							storage.Data.ColumnFrom(first, j),
 							result.RowFrom(j, Math.Max(0, j - upperBandwidth)));
 					}
 
@@ -1358,7 +1358,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 				// Without Copy intent, the vector shares band storage, and writes to it change the
 				// matrix.
 				diagonalVector = Vector.Create(length, 
-					storage.Array.RowFrom(upperBandwidth - index, index));
+					storage.Data.RowFrom(upperBandwidth - index, index));
 			}
 			else
 			{
@@ -1368,7 +1368,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 					return new ConstantVector(length, 0);
 
 				diagonalVector = Vector.Create(length, 
-					storage.Array.Row(upperBandwidth - index));
+					storage.Data.Row(upperBandwidth - index));
 			}
 
 			if (intent == Intent.Copy)
@@ -1469,7 +1469,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 				for (int j = 0; j <= UpperBandwidth; j++)
 				{
 					implementation.MultiplyInPlace(rowCount - j, 
-						factor, storage.Array.RowFrom(UpperBandwidth - j, j));
+						factor, storage.Data.RowFrom(UpperBandwidth - j, j));
 				}
 			}
 			else
@@ -1483,7 +1483,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 						break;
 
 					implementation.MultiplyInPlace(bandRowCount,
-							factor, storage.ColumnAt(bandRowFrom, j));
+							factor, storage.ColumnSlice(bandRowFrom, j));
 				}
 			}
 
@@ -1601,7 +1601,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 					TransposeOperation trans = TransposeOperation.None;
 					CoreImplementations.LinearAlgebra.BandTriangularSolveInPlace(triangleMode, 
 						trans, diagonalMode,
-						columnCount, Bandwidth, storage.Array, result.Storage);
+						columnCount, Bandwidth, storage.Data, result.Storage);
 					return result;
 				case MatrixStructure.Symmetric:
 					BandCholeskyDecomposition choleskyDecomposition = 
@@ -1669,7 +1669,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 					// info from the kernel is not inspected after this call.
 					CoreImplementations.Decompositions.BandTriangularSolve(triangleMode, 
 						TransposeOperation.None, diagonalMode, rowCount, Bandwidth, result.columnCount, 
-						storage.Array, result.Storage, out info);
+						storage.Data, result.Storage, out info);
 
 					return result;
 				case MatrixStructure.Symmetric:
@@ -1732,7 +1732,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 					// Same as the non-transposed case, except the kernel is told to use the
 					// transpose.
 					CoreImplementations.Decompositions.BandTriangularSolve(triangleMode, TransposeOperation.Transpose, diagonalMode, rowCount,
-						Bandwidth, result.columnCount, storage.Array, result.Storage, out info);
+						Bandwidth, result.columnCount, storage.Data, result.Storage, out info);
 					
 					return result;
 				case MatrixStructure.Symmetric:
@@ -1980,9 +1980,9 @@ namespace Extreme.Mathematics.LinearAlgebra
 			info.AddValue("uplo", (int)this.triangleMode);
 			info.AddValue("diag", (int)this.diagonalMode);
 
-			info.AddValue("values", this.storage.Array.Values,
-				this.storage.Array.Values.GetType());
-			info.AddValue("offset", this.storage.Array.Offset);
+			info.AddValue("values", this.storage.Data.Values,
+				this.storage.Data.Values.GetType());
+			info.AddValue("offset", this.storage.Data.Offset);
 
 			info.AddValue("kl", LowerBandwidth);
 			info.AddValue("ku", this.upperBandwidth);
@@ -1993,7 +1993,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 		{
 			get
 			{
-				return storage.Array;
+				return storage.Data;
 			}
 		}
 
@@ -2001,7 +2001,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 		{
 			get
 			{
-				return storage.Array.Values;
+				return storage.Data.Values;
 			}
 		}
 
@@ -2009,7 +2009,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 		{
 			get
 			{
-				return storage.Array.Offset;
+				return storage.Data.Offset;
 			}
 		}
 
@@ -2019,7 +2019,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 			{
 				// The increment between consecutive storage columns is the band leading dimension,
 				// not the row count.
-				return storage.Array.LeadingDimension;
+				return storage.Data.LeadingDimension;
 			}
 		}
 
