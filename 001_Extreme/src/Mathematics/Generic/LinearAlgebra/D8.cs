@@ -202,7 +202,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
       // The target must have room for Length elements starting at index.
       if (index + Length > array.Length)
-        throw Extreme.Mathematics.Vector.CreateTooShortException("array");
+        throw CreateTooShortException("array");
 
       for (int i = 0; i < Length; i++)
       {
@@ -228,7 +228,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         throw new ArgumentOutOfRangeException("index");
       // The destination is written through SetValue, so its own layout is respected.
       if (index + Length > vector.Length)
-        throw Extreme.Mathematics.Vector.CreateTooShortException("vector");
+        throw CreateTooShortException("vector");
       for (int i = 0; i < Length; i++)
       {
         vector.SetValue(GetValue(i), i + index);

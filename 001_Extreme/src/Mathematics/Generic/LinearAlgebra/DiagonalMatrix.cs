@@ -396,7 +396,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // When overwriting, the factor is this instance, so later changes to either are seen
             // by both.
             Matrix<T> factor = overwriteMatrix ? this : this.Clone();
-            return LUDecomposition<T>.Create(this, overwriteMatrix, null, l, factor, null);
+            return LUDecomposition<T>.FromFactors(this, overwriteMatrix, null, l, factor, null);
         }
 
         /// <summary>

@@ -509,7 +509,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             YF();
 
             // Use an LU factorization to compute the determinant of the matrix
-            LUDecomposition<T> factorization = LUDecompositionFactory<T>.Default.Create(this, false);
+            LUDecomposition<T> factorization = DecompositionFactory<T>.Instance.CreateSparseLU(this, false);
 
             return factorization.GetDeterminant();
         }

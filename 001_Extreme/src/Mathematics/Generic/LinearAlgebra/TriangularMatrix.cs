@@ -1306,7 +1306,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 }
             }
 
-            return LUDecomposition<T>.Create(this, overwriteMatrix,
+            return LUDecomposition<T>.FromFactors(this, overwriteMatrix,
                 rowPermutation, L, U, columnPermutation);
         }
 
@@ -1348,7 +1348,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
         public override T GetDeterminant()
         {
-			this.EnsureDecomposition();
+			this.YF();
 			// A unit diagonal triangular matrix always has determinant one.
 			if (Attributes.IsUnitDiagonal) return Operations<T>.One;
             int c0 = storage.Offset;
@@ -1370,13 +1370,13 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         {
             // The inverse is obtained through a triangular decomposition. When overwrite is true,
             // this matrix may be reused for it.
-            TriangularDecomposition<T> tri = MatrixDecompositions<T>.Instance.GetDecomposition(this, overwrite);
+            TriangularDecomposition<T> tri = DecompositionFactory<T>.Instance.CreateTriangular(this, overwrite);
             return tri.GetInverse();
         }
 
         public override T EstimateConditionNumber()
         {
-            TriangularDecomposition<T> tri = MatrixDecompositions<T>.Instance.GetDecomposition(this, false);
+            TriangularDecomposition<T> tri = DecompositionFactory<T>.Instance.CreateTriangular(this, false);
             return tri.EstimateConditionNumber();
         }
 
