@@ -903,7 +903,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                     else
                         return base.GetDiagonal(index, intent);
                 }
-                return new IndexedVector<T>(values, indexes);
+                return new IndexedVector<T>(indexes.Length, values, indexes, 0, 1);
             }
 
             return base.GetDiagonal(index, intent);
@@ -917,7 +917,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// <returns></returns>
         public override LUDecomposition<T> GetLUDecomposition(bool overwriteMatrix)
         {
-            return SparseFactorization<T>.Instance.LUDecompose(this, overwriteMatrix);
+            return DecompositionFactory<T>.Instance.CreateSparseLU(this, overwriteMatrix);
         }
 
         /// <summary>
@@ -926,7 +926,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// <returns></returns>
         public override CholeskyDecomposition<T> GetCholeskyDecomposition(bool overwriteMatrix)
         {
-            return SparseFactorization<T>.Instance.CholeskyDecompose(this, overwriteMatrix);
+            return DecompositionFactory<T>.Instance.CreateSparseCholesky(this, overwriteMatrix);
         }
         #endregion // Decompositions
 
