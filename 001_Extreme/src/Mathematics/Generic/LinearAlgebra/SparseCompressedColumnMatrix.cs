@@ -1171,7 +1171,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                             leftOperation, RowCount, ColumnCount, Operations<T>.One,
                             Structure, MatrixTriangle, MatrixDiagonal,
                             values, rows, pointerB, pointerE,
-                            vector, Operations<T>.Zero, resultVector);
+                            new ArraySlice<T>(vector), Operations<T>.Zero, new ArraySlice<T>(resultVector));
 
                         // Reset input vector
                         for (int j = 0; j < length; j++)
@@ -1211,7 +1211,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                             sparse.RowCount, sparse.ColumnCount, Operations<T>.One,
                             sparse.Structure, sparse.MatrixTriangle, sparse.MatrixDiagonal,
                             sparse.values, sparse.rows, sparse.pointerB, sparse.pointerE,
-                            input, Operations<T>.Zero, output);
+                            new ArraySlice<T>(input), Operations<T>.Zero, new ArraySlice<T>(output));
 
                         // Reset input vector
                         for (int i = 0; i < length; i++)
