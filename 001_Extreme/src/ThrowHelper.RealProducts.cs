@@ -23,6 +23,19 @@ namespace Extreme
         }
 
         /// <summary>
+        /// Checks that op(left) * op(right) is defined for real matrices: op(left) has as many
+        /// columns as op(right) has rows.
+        /// </summary>
+        public static void CheckProductDimensions(Matrix left, TransposeOperation leftOperation, Matrix right, TransposeOperation rightOperation)
+        {
+            int inner = leftOperation.IsTransposed() ? left.RowCount : left.ColumnCount;
+            if (inner != (rightOperation.IsTransposed() ? right.ColumnCount : right.RowCount))
+                throw new DimensionMismatchException(
+                    leftOperation.IsTransposed() ? DimensionType.Row : DimensionType.Column, "left",
+                    rightOperation.IsTransposed() ? DimensionType.Column : DimensionType.Row, "right");
+        }
+
+        /// <summary>
         /// Checks that op(matrix) and op(other) have the same shape, so that they can be added.
         /// </summary>
         public static void CheckDimensionsAdd(Matrix matrix, TransposeOperation transposeA, TransposeOperation transposeB, Matrix other)

@@ -1380,7 +1380,7 @@ namespace Extreme.Statistics
             {
                 DenseVector values = x.AsDenseVector();
                 // Puts a leading 1 in front of x so the intercept variance takes part in x' C x.
-                x = new UnitBandVector(x.Length + 1, 0, x.O, VZ.V, values.StorageArray, values.Storage.Offset, values.StorageIncrement, true);
+                x = new UnitBandVector(x.Length + 1, 0, x.O, UnitPosition.Start, values.StorageArray, values.Storage.Offset, values.StorageIncrement, true);
             }
 
             // The prediction variance adds s squared to the variance of the fitted mean.
@@ -1418,7 +1418,7 @@ namespace Extreme.Statistics
             if (!noIntercept)
             {
                 DenseVector values = x.AsDenseVector();
-                x = new UnitBandVector(x.Length + 1, 0, x.O, VZ.V, values.StorageArray, values.Storage.Offset, values.StorageIncrement, true);
+                x = new UnitBandVector(x.Length + 1, 0, x.O, UnitPosition.Start, values.StorageArray, values.Storage.Offset, values.StorageIncrement, true);
             }
             // The variance of the fitted mean alone, with no s squared term, so this band is
             // narrower than the prediction band.

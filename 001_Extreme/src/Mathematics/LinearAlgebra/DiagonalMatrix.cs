@@ -184,7 +184,7 @@ namespace Extreme.Mathematics.LinearAlgebra
         public override DenseVector AddProductToVector(double alpha, Vector vector, TransposeOperation trans,
             double beta, DenseVector resultVector)
         {
-            DataHelper.CheckProductArguments(this, vector, trans, resultVector);
+            ThrowHelper.CheckProductDimensions(this, vector, trans, resultVector);
 
             // When beta is zero the result is cleared instead of multiplied, so NaN or infinity
             // already in resultVector does not carry over.
@@ -255,7 +255,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             if (object.ReferenceEquals(matrix, null))
                 throw new ArgumentNullException("matrix");
 
-            DataHelper.CheckProductArguments(matrix, TransposeOperation.None, diagonalMatrix, TransposeOperation.None);
+            ThrowHelper.CheckProductDimensions(matrix, TransposeOperation.None, diagonalMatrix, TransposeOperation.None);
 
             // A private copy is made so the column scaling does not touch the argument.
             var result = (Matrix)matrix.Clone();
@@ -286,7 +286,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             if (object.ReferenceEquals(rightHandSide, null))
                 throw new ArgumentNullException("rightHandSide");
             if (RowCount != ColumnCount)
-                throw DataHelper.CreateMatrixNotSquaredException();
+                throw new MatrixNotSquareException();
             if (RowCount != rightHandSide.Length)
                 throw new DimensionMismatchException(DimensionType.Length, "rightHandSide", DimensionType.Row);
 
@@ -310,9 +310,9 @@ namespace Extreme.Mathematics.LinearAlgebra
             if (object.ReferenceEquals(rightHandSide, null))
                 throw new ArgumentNullException("rightHandSide");
             if (RowCount != ColumnCount)
-                throw DataHelper.CreateMatrixNotSquaredException();
+                throw new MatrixNotSquareException();
             if (RowCount != rightHandSide.RowCount)
-                throw DataHelper.CreateMatrixDimensionException("rightHandSide");
+                throw new DimensionMismatchException(DimensionType.Row, "rightHandSide", DimensionType.Row);
 
             if (IsSingular())
                 throw new MatrixSingularException();
@@ -350,7 +350,7 @@ namespace Extreme.Mathematics.LinearAlgebra
         public override double GetDeterminant()
         {
             if (RowCount != ColumnCount)
-                throw DataHelper.CreateMatrixNotSquaredException();
+                throw new MatrixNotSquareException();
 
             // A nonzero offset on a square matrix leaves a zero row, so the determinant is zero.
             if (index != 0)
@@ -414,7 +414,7 @@ namespace Extreme.Mathematics.LinearAlgebra
         public override Matrix GetInverse(bool overwrite)
         {
             if (RowCount != ColumnCount)
-                throw DataHelper.CreateMatrixNotSquaredException();
+                throw new MatrixNotSquareException();
 
             if (IsSingular())
                 throw new MatrixSingularException();
@@ -592,7 +592,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             if (object.ReferenceEquals(matrix, null))
                 throw new ArgumentNullException("matrix");
 
-            DataHelper.CheckProductArguments(this, transposeA, matrix, transposeB);
+            ThrowHelper.CheckProductDimensions(this, transposeA, matrix, transposeB);
 
             var m = matrix;
             if (transposeB == TransposeOperation.Transpose ||

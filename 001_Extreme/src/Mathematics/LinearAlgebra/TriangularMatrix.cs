@@ -832,7 +832,7 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 					return new ConstantVector(1, 1);
 				else
 					return new UnitBandVector(dimension, 0, dimension - 1,
-						VZ.V,
+						UnitPosition.Start,
 						storage.Values, storage.Offset + index +
 						storage.LeadingDimension * (1 + start),
 						storage.LeadingDimension * stride, true);
@@ -856,7 +856,7 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 		{
 			offset += storage.LeadingDimension;
 			return new UnitBandVector(dimension, startIndex, length,
-				VZ.V, storage.Values, offset, increment, true);
+				UnitPosition.Start, storage.Values, offset, increment, true);
 		}
 		else
 		{
@@ -884,7 +884,7 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 					return new ConstantVector(1, 1);
 				else
 					return new UnitBandVector(dimension, 0, dimension - 1,
-						VZ.Z,
+						UnitPosition.End,
 						storage.Values, storage.Offset + index +
 						start * storage.LeadingDimension,
 						storage.LeadingDimension * stride, true);
@@ -905,7 +905,7 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 
 		if (unitDiagonal == MatrixDiagonal.UnitDiagonal)
 			return new UnitBandVector(dimension, startIndex, length,
-				VZ.Z, storage.Values, offset, increment, true);
+				UnitPosition.End, storage.Values, offset, increment, true);
 		else
 			return new BandVector(dimension, startIndex, length,
 				storage.Values, offset, increment, true);
@@ -928,7 +928,7 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 					return new ConstantVector(1, 1);
 				else
 					return new UnitBandVector(dimension, 0, dimension - 1,
-						VZ.V, storage.Values,
+						UnitPosition.Start, storage.Values,
 						storage.Offset + (1 + start) + index * storage.LeadingDimension,
 						stride, true);
 			}
@@ -948,7 +948,7 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 			{
 				offset += increment;
 				return new UnitBandVector(dimension, startIndex, length,
-					VZ.V, storage.Values, offset, increment, true);
+					UnitPosition.Start, storage.Values, offset, increment, true);
 			}
 			else
 				return new BandVector(dimension, startIndex, length, storage.Values, offset, increment, true);
@@ -972,7 +972,7 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 					return new ConstantVector(1, 1);
 				else
 					return new UnitBandVector(dimension, 0, dimension - 1,
-						VZ.Z, storage.Values,
+						UnitPosition.End, storage.Values,
 						storage.Offset + start + index * storage.LeadingDimension,
 						stride, true);
 			}
@@ -989,7 +989,7 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 
 			if (unitDiagonal == MatrixDiagonal.UnitDiagonal)
 				return new UnitBandVector(dimension, startIndex, length,
-					VZ.Z, storage.Values, offset, increment, true);
+					UnitPosition.End, storage.Values, offset, increment, true);
 			else
 				return new BandVector(dimension, startIndex, length, storage.Values, offset, increment, true);
 		}
