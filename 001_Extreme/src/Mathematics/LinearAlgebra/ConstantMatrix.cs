@@ -118,7 +118,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 				throw new ArgumentNullException("rightHandSide");
 
 			if (RowCount != ColumnCount)
-				throw DecompositionOperation.NotSquare();
+				throw new MatrixNotSquareException();
 
 			if (RowCount != rightHandSide.Length)
 				throw new DimensionMismatchException(
@@ -150,10 +150,10 @@ namespace Extreme.Mathematics.LinearAlgebra
 				throw new ArgumentNullException("rightHandSide");
 
 			if (RowCount != ColumnCount)
-				throw DecompositionOperation.NotSquare();
+				throw new MatrixNotSquareException();
 
 			if (RowCount != rightHandSide.RowCount)
-				throw DecompositionOperation.IncompatibleOperands("rightHandSide");
+				throw new DimensionMismatchException(DimensionType.Row, "rightHandSide", DimensionType.Row);
 
 			if (IsSingular())
 				throw new MatrixSingularException();
@@ -192,7 +192,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 		public override double GetDeterminant()
 		{
 			if (RowCount != ColumnCount)
-				throw DecompositionOperation.NotSquare();
+				throw new MatrixNotSquareException();
 
 			// A square matrix larger than 1x1 has identical rows, so its determinant is zero. A
 			// 1x1 matrix has its single element as the determinant.
@@ -299,7 +299,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 		public override Matrix GetInverse(bool overwrite)
 		{
 			if (ColumnCount != RowCount)
-				throw DecompositionOperation.NotSquare();
+				throw new MatrixNotSquareException();
 
 			// Singular unless this is a 1x1 matrix
 			if (RowCount <= 1 && value != 0)

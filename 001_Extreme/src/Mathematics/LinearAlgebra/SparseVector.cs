@@ -876,7 +876,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             {
                 EnsureWritable();
                 CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(
-                    length, factor, dense.Storage, data);
+                    length, factor, dense.Storage, new ArraySlice<double>(data));
 
                 return this;
             }
@@ -950,7 +950,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             // Only the stored entries are scaled; implicit zeroes stay zero even for an infinite
             // or NaN factor.
             if (Length > 0)
-                CoreImplementations.LinearAlgebra.MultiplyInPlace(nonZeroCount, factor, data);
+                CoreImplementations.LinearAlgebra.MultiplyInPlace(nonZeroCount, factor, new ArraySlice<double>(data));
 
             return this;
         }
@@ -1069,9 +1069,9 @@ namespace Extreme.Mathematics.LinearAlgebra
             switch (order)
             {
                 case 1 :
-                    return CoreImplementations.LinearAlgebra.OneNorm(nonZeroCount, data);
+                    return CoreImplementations.LinearAlgebra.OneNorm(nonZeroCount, new ArraySlice<double>(data));
                 case 2 :
-                    return CoreImplementations.LinearAlgebra.TwoNorm(nonZeroCount, data);
+                    return CoreImplementations.LinearAlgebra.TwoNorm(nonZeroCount, new ArraySlice<double>(data));
             }
 
             double sum = 0;
@@ -1143,7 +1143,7 @@ namespace Extreme.Mathematics.LinearAlgebra
 
             // The kernel returns a storage slot, which is turned into a vector position through
             // indexes.
-            return indexes[CoreImplementations.LinearAlgebra.AbsoluteMaxIndex(nonZeroCount, data)];
+            return indexes[CoreImplementations.LinearAlgebra.AbsoluteMaxIndex(nonZeroCount, new ArraySlice<double>(data))];
         }
 
         public override int MinIndex()

@@ -27,10 +27,10 @@ partial class TriangularMatrix {
 
 		// An upper triangle needs at least as many rows as columns, so the leading square is
 		// triangular.
-		if (RowCount < ColumnCount && triangleMode == MatrixTriangle.Upper)
+		if (RowCount < ColumnCount && this.triangleMode == MatrixTriangle.Upper)
 			throw new DimensionMismatchException(StringResources.GetString("matrixNotSquareInstance"));
 
-		if (ColumnCount < RowCount && triangleMode == MatrixTriangle.Lower)
+		if (ColumnCount < RowCount && this.triangleMode == MatrixTriangle.Lower)
 			throw new DimensionMismatchException(StringResources.GetString("matrixNotSquareInstance"));
 
 		// A zero diagonal entry is rejected before work starts, leaving the right-hand side
@@ -83,10 +83,10 @@ partial class TriangularMatrix {
 		if (ColumnCount != rightHandSide.RowCount)
 			throw new DimensionMismatchException(DimensionType.Row, nameof(rightHandSide), DimensionType.Column);
 
-		if (RowCount < ColumnCount && triangleMode == MatrixTriangle.Upper)
+		if (RowCount < ColumnCount && this.triangleMode == MatrixTriangle.Upper)
 			throw new DimensionMismatchException(StringResources.GetString("matrixNotSquareInstance"));
 
-		if (ColumnCount < RowCount && triangleMode == MatrixTriangle.Lower)
+		if (ColumnCount < RowCount && this.triangleMode == MatrixTriangle.Lower)
 			throw new DimensionMismatchException(StringResources.GetString("matrixNotSquareInstance"));
 
 		if (GetDiagonal().AbsoluteMin() == 0)
