@@ -18,10 +18,10 @@ namespace Extreme
         {
             SU<A> aData = a.FE();
             SU<A> bData = b.FE();
-            int vind1 = aData.V;
-            int vind2 = aData.Z;
-            int uind1 = bData.V;
-            int uind2 = bData.Z;
+            int vind1 = aData.Beg;
+            int vind2 = aData.End;
+            int uind1 = bData.Beg;
+            int uind2 = bData.End;
             int vUsed = vind2 - vind1;
             int uUsed = uind2 - uind1;
 
@@ -38,10 +38,10 @@ namespace Extreme
                 return DotProductBySearch(b, a);
             }
 
-            int[] vind = aData.O;
-            A[] v = aData.O;
-            int[] uind = bData.O;
-            A[] u = bData.O;
+            int[] vind = aData.Indexes;
+            A[] v = aData.Values;
+            int[] uind = bData.Indexes;
+            A[] u = bData.Values;
 
             // Both index ranges must hold at least one item here, since the first index of each
             // range is read before any bounds check.
@@ -87,14 +87,14 @@ namespace Extreme
             SU<A> bData = b.FE();
             A sum = Extreme.Mathematics.Operations<A>.Zero;
 
-            int vind2 = aData.Z;
-            int i = bData.V;
-            int iend = bData.Z;
-            int[] vind = aData.O;
-            A[] v = aData.O;
-            int[] uind = bData.O;
-            A[] u = bData.O;
-            for (int vi = aData.V; vi < vind2 && i < iend; vi++)
+            int vind2 = aData.End;
+            int i = bData.Beg;
+            int iend = bData.End;
+            int[] vind = aData.Indexes;
+            A[] v = aData.Values;
+            int[] uind = bData.Indexes;
+            A[] u = bData.Values;
+            for (int vi = aData.Beg; vi < vind2 && i < iend; vi++)
             {
                 // The search restarts at the last position reached, so each pass looks only at the
                 // rest of the sorted indices.
