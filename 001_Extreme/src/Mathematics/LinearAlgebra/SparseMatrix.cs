@@ -705,7 +705,7 @@ namespace Extreme.Mathematics.LinearAlgebra
                 throw new MatrixNotSquareException();
 
             // The determinant is computed from an LU factorization of this matrix.
-            LuFactorization decomp = new LuFactorization(this, false);
+            SparseSingularLUDecomposition decomp = new SparseSingularLUDecomposition(this, false);
             return decomp.GetDeterminant();
         }
 
