@@ -56,7 +56,7 @@ namespace Extreme.Mathematics.Curves
             if (yValues == null)
                 throw new ArgumentNullException("yValues");
             if (xValues.Length != yValues.Length)
-                ErrorHelper.UnequalSizes("xValues", "yValues");
+                ThrowHelper.ThrowDimensionMismatch("xValues", "yValues");
 
             parameterCount = xValues.Length;
             // The x-values are copied first so their order can be checked before the y-values and
@@ -121,7 +121,7 @@ namespace Extreme.Mathematics.Curves
             if (yValues == null)
                 throw new ArgumentNullException("yValues");
             if (xValues.Count != yValues.Count)
-                ErrorHelper.UnequalSizes("xValues", "yValues");
+                ThrowHelper.ThrowDimensionMismatch("xValues", "yValues");
 
             parameterCount = xValues.Count;
             xValues.CopyTo(Parameters.parameters, 0);
@@ -145,7 +145,7 @@ namespace Extreme.Mathematics.Curves
             if (yValues == null)
                 throw new ArgumentNullException("yValues");
             if (xValues.Count != yValues.Count)
-                ErrorHelper.UnequalSizes("xValues", "yValues");
+                ThrowHelper.ThrowDimensionMismatch("xValues", "yValues");
 
             parameterCount = xValues.Count;
             xValues.CopyTo(Parameters.parameters, 0);
@@ -261,14 +261,14 @@ namespace Extreme.Mathematics.Curves
             if (newValues == null)
                 throw new ArgumentNullException("newValues");
             if (indexes.Length != newValues.Length)
-                ErrorHelper.UnequalSizes("indexes", "values");
+                ThrowHelper.ThrowDimensionMismatch("indexes", "values");
 
             // Check that index values are within bounds.
             for (int i = 0; i < indexes.Length; i++)
             {
                 if (indexes[i] < 0 || indexes[i] > this.NumberOfIntervals)
                     
-                    throw ErrorHelper.OutOfRange("indexes");
+                    throw new ArgumentOutOfRangeException("indexes");
             }
             
             // Copy the parameters into an array and check the result for validity,
@@ -309,14 +309,14 @@ namespace Extreme.Mathematics.Curves
             if (newValues == null)
                 throw new ArgumentNullException("newValues");
             if (indexes.Length != newValues.Length)
-                ErrorHelper.UnequalSizes("indexes", "newValues");
+                ThrowHelper.ThrowDimensionMismatch("indexes", "newValues");
 
             // Check that index values are within bounds.
             for (int i = 0; i < indexes.Length; i++)
             {
                 if (indexes[i] < 0 || indexes[i] > this.NumberOfIntervals)
 
-                    throw ErrorHelper.OutOfRange("indexes");
+                    throw new ArgumentOutOfRangeException("indexes");
             }
 
             for (int i = 0; i < indexes.Length; i++)
@@ -334,7 +334,7 @@ namespace Extreme.Mathematics.Curves
             if (newValues == null)
                 throw new ArgumentNullException("newValues");
             if (indexes.Length != newValues.Length)
-                ErrorHelper.UnequalSizes ("indexes", "values");
+                ThrowHelper.ThrowDimensionMismatch("indexes", "values");
 
             // An empty request returns early and raises no change notification.
             if (indexes.Length == 0)

@@ -142,7 +142,7 @@ namespace Extreme.Mathematics.Curves.Nonlinear
 			if (ReferenceEquals(yValues, null))
 				throw new ArgumentNullException("yValues");
 			if (xValues.Length != yValues.Length)
-				ExceptionUtils.ThrowSequenceLengthsNotEqual("xValues", "yValues");
+				ThrowHelper.ThrowDimensionMismatch("xValues", "yValues");
 			Vector result = Vector.Create(Parameters.Count);
 			// The median x stands in for the center, where the curve is halfway between its
 			// plateaus.

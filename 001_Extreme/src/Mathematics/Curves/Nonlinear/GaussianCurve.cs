@@ -98,7 +98,7 @@ namespace Extreme.Mathematics.Curves.Nonlinear
 			if (ReferenceEquals(yValues, null))
 				throw new ArgumentNullException("yValues");
 			if (xValues.Length != yValues.Length)
-				ExceptionUtils.ThrowSequenceLengthsNotEqual("xValues", "yValues");
+				ThrowHelper.ThrowDimensionMismatch("xValues", "yValues");
 			Vector result = Vector.Create(Parameters.Count);
 			// The baseline guess is the y value at the smallest x, not the smallest y.
 			double yMin = yValues[xValues.MinIndex()];

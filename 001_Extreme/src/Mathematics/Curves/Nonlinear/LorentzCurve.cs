@@ -150,7 +150,7 @@ namespace Extreme.Mathematics.Curves.Nonlinear
 			if (ReferenceEquals(yValues, null))
 				throw new ArgumentNullException("yValues");
 			if (xValues.Length != yValues.Length)
-				ExceptionUtils.ThrowSequenceLengthsNotEqual("xValues", "yValues");
+				ThrowHelper.ThrowDimensionMismatch("xValues", "yValues");
 			Vector result = Vector.Create(Parameters.Count);
 			// yMin is the y value at the smallest x, used as a reference baseline, not the minimum
 			// y.

@@ -90,7 +90,7 @@ namespace Extreme.Mathematics.Curves.Nonlinear
 			if (ReferenceEquals(yValues, null))
 				throw new ArgumentNullException("yValues");
 			if (xValues.Length != yValues.Length)
-				ExceptionUtils.ThrowSequenceLengthsNotEqual("xValues", "yValues");
+				ThrowHelper.ThrowDimensionMismatch("xValues", "yValues");
 			double yMax = yValues.Max();
 			double yMin = yValues.Min();
 			double xMax = xValues.Max();
