@@ -12,6 +12,17 @@ Namespace Charting
         Private editedCell As Cell
 
         ' Methods
+        Public Overrides Function PerformUndoAction(ByVal sender As Object) As Boolean
+            Me.editedCell.Value = Me.newValue
+            Return True
+        End Function
+
+        Public Overrides Function Undo(ByVal sender As Object) As Boolean
+            Me.editedCell.Value = Me.oldValue
+            Me.spreadsheet.SetActiveCell(Me.editedCell.Row.Index, Me.editedCell.Column.Index)
+            Return True
+        End Function
+
         Public Overrides Function ToString() As String
             ' The position part uses the edited cell's current row and column header labels.
             Dim str2 As String = StringTable2.GetText(&H12E9E7) & Me.spreadsheet.Rows(Me.editedCell.Row.Index).Label & StringTable2.GetText(&H12E9FA) & Me.spreadsheet.Columns(Me.editedCell.Column.Index).Label

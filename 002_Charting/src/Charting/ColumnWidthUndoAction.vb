@@ -18,9 +18,9 @@ Namespace Charting
             End If
 
             Dim subCtr As Integer = 1
-            ' Entries are one-based, from 1 to EntryCount. Every column in every entry gets the
+            ' Entries are one-based, from 1 to RangeCount. Every column in every entry gets the
             ' single NewWidth.
-            Do While subCtr <= Me.colWidths.EntryCount
+            Do While subCtr <= Me.colWidths.RangeCount
                 Dim i As Integer
                 With colWidths.Entries(subCtr)
                     For i = .FirstColumn To .LastColumn
@@ -38,15 +38,15 @@ Namespace Charting
             ' apply to the sheet as it is after the delete.
             Me.unInsertColumn()
             Dim ctr1, ctr2 As Integer
-            For ctr1 = 1 To Me.colWidths.EntryCount
+            For ctr1 = 1 To Me.colWidths.RangeCount
                 ctr2 = 0
                 With colWidths.Entries(ctr1)
                     Dim i As Integer
-                    ' OldWidths is zero-based within each entry, so columns 4 to 6 read
-                    ' OldWidths(0) to OldWidths(2).
+                    ' Widths is zero-based within each entry, so columns 4 to 6 read
+                    ' Widths(0) to Widths(2).
                     For i = .FirstColumn To .LastColumn
-                        Me.spreadsheet.SetColumnWidth(i, .OldWidths(ctr2))
-                        Me.resizeColumnLock(i, .OldWidths(ctr2))
+                        Me.spreadsheet.SetColumnWidth(i, .Widths(ctr2))
+                        Me.resizeColumnLock(i, .Widths(ctr2))
                         ctr2 = ctr2 + 1
                     Next
                 End With
