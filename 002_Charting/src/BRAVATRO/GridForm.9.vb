@@ -182,19 +182,19 @@ Partial Public NotInheritable Class GridForm
         Dim i, j, m As Integer
 
         ColumnWidthChange.NewWidth = e.Width
-        ColumnWidthChange.ColumnListNumber = e.ColumnList.Count
+        ColumnWidthChange.RangeCount = e.ColumnList.Count
         ' The upper bound is the count, so entries run from 1 to N and element 0 is never filled.
-        ReDim ColumnWidthChange.ColumnList(ColumnWidthChange.ColumnListNumber)
-      For i = 1 To ColumnWidthChange.ColumnListNumber
+        ReDim ColumnWidthChange.Entries(ColumnWidthChange.RangeCount)
+      For i = 1 To ColumnWidthChange.RangeCount
          Dim CCEA As FarPoint.Win.Spread.ColumnWidthChangeExtents
          CCEA = CType(e.ColumnList.Item(i - 1), FarPoint.Win.Spread.ColumnWidthChangeExtents)
-         ColumnWidthChange.ColumnList(i).FirstColumn = CCEA.FirstColumn
-         ColumnWidthChange.ColumnList(i).LastColumn = CCEA.LastColumn
+         ColumnWidthChange.Entries(i).FirstColumn = CCEA.FirstColumn
+         ColumnWidthChange.Entries(i).LastColumn = CCEA.LastColumn
          ' Holds Last-First+1 widths, indexed from 0.
-         ReDim ColumnWidthChange.ColumnList(i).ColumnWidths(CCEA.LastColumn - CCEA.FirstColumn)
+         ReDim ColumnWidthChange.Entries(i).Widths(CCEA.LastColumn - CCEA.FirstColumn)
          j = 0
          For m = CCEA.FirstColumn To CCEA.LastColumn
-            ColumnWidthChange.ColumnList(i).ColumnWidths(j) = CInt(e.View.GetSheetView.Columns(m).Width)
+            ColumnWidthChange.Entries(i).Widths(j) = CInt(e.View.GetSheetView.Columns(m).Width)
             j += 1
          Next m
       Next i

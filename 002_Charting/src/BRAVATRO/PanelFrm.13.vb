@@ -84,7 +84,7 @@ Partial Public Class PanelFrm
                     load_clp = New FarPoint.Win.Spread.UndoRedo.ClipboardPasteUndoAction
                     Dim bln As Boolean = Spreadsheet(_sheetIndex).UndoManager.PerformUndoAction(load_clp)
                 Case cMnuPanelAutoSum.Name
-                    autoSum = New Charting.SelectionUndoAction3
+                    autoSum = New Charting.SelectionUndoAction3(Spreadsheet(_sheetIndex).Sheets(0))
                     Dim bln As Boolean = Spreadsheet(_sheetIndex).UndoManager.PerformUndoAction(autoSum)
                 Case cMnuPanelUndo.Name
                     Dim bln As Boolean = Spreadsheet(_sheetIndex).UndoManager.Undo

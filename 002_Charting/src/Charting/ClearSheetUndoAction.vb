@@ -21,7 +21,15 @@ Friend NotInheritable Class ClearSheetUndoAction
     Private arrColumnwidth() As Boolean
     Private bUndo As Boolean 'Flag to check Undo
     Private bRedo As Boolean
+    Private sortColumns() As Integer 'Sort keys 1 to 3 as chosen in the sort dialog
+    Private sortAscending() As Boolean
 #End Region
+
+    Friend Sub New(ByVal columns() As Integer, ByVal ascending() As Boolean, ByVal undone As Boolean)
+        sortColumns = columns
+        sortAscending = ascending
+        bUndo = undone
+    End Sub
 
 #Region "UndoSaveState"
 

@@ -33,6 +33,11 @@ Friend NotInheritable Class PasteUndoAction : Inherits UndoAction
     Dim TotalPasteRows As Integer
     Dim actcell As Cell
     Dim pastetransposed As Boolean
+
+    ''' <summary>A paste; transposed for the special paste.</summary>
+    Friend Sub New(ByVal transposed As Boolean)
+        pastetransposed = transposed
+    End Sub
     ''' <summary>
     ''' Captures the cells that the paste will overwrite as CSV before the paste happens. The return
     ''' value tells the caller whether there is anything to undo.
@@ -306,6 +311,17 @@ Friend NotInheritable Class CellValueUndoAction : Inherits UndoAction
     Private newCellContents As Object
     Private obsIndex As Integer
     Private ColIndex As Integer
+
+    ''' <summary>Puts value into the cell at 1-based row and column.</summary>
+    Friend Sub New(ByVal row As Integer, ByVal column As Integer, ByVal value As Object)
+        obsIndex = row
+        ColIndex = column
+        newCellContents = value
+    End Sub
+
+    Public Overrides Sub PerformAction(ByVal sender As Object)
+        ExportHelpers.SetCellValueSafe(My.Forms.ActiveForm.X_Data_View(), obsIndex, ColIndex, newCellContents)
+    End Sub
     ''' <summary>
     ''' Records the cell's value before it changes. A blank column, or any exception, produces a
     ''' message or False, and no undo entry is recorded.
@@ -351,6 +367,19 @@ Friend NotInheritable Class SelectionUndoAction2 : Inherits UndoAction
     Private cellSnapshots() As ImportSettings.CellSnapshot
     Private snapshotCount As Integer
     Private clipText As String
+
+    ''' <summary>The count cells of cells (1 to count), each replaced by its Rep, within range.</summary>
+    Friend Sub New(ByVal count As Integer, ByVal cells() As ImportSettings.CellSnapshot, ByVal range As CellRange)
+        snapshotCount = count
+        cellSnapshots = cells
+        selCellRange = range
+    End Sub
+
+    Public Overrides Sub PerformAction(ByVal sender As Object)
+        For i As Integer = 1 To snapshotCount
+            ExportHelpers.SetCellValueSafe(My.Forms.ActiveForm.X_Data_View(), cellSnapshots(i).erow, cellSnapshots(i).ecol, cellSnapshots(i).Rep)
+        Next
+    End Sub
 
     ''' <summary>
     ''' Reselects the earlier range, then reloads it from the stored text.

@@ -9,6 +9,12 @@ Namespace Charting
         Private spreadsheet As SheetView
         Private colWidths As ValueModule.ColumnWidthState
 
+        ''' <summary>Undoes the width change kept in state on sheet.</summary>
+        Friend Sub New(ByVal sheet As SheetView, ByVal state As ValueModule.ColumnWidthState)
+            Me.spreadsheet = sheet
+            Me.colWidths = state
+        End Sub
+
 
         ' Methods
         Public Overrides Function PerformUndoAction(ByVal sender As Object) As Boolean

@@ -13,6 +13,25 @@ Partial Friend NotInheritable Class ColumnWidthUndoAction2
     Friend Sheet As SheetView
     Private mState As ValueModule.ColumnWidthState
 
+    ''' <summary>Fits the column whose edge was double-clicked (or the selected columns holding it) on the data sheet.</summary>
+    Friend Sub New(ByVal column As Integer)
+        ColumnIndex = column
+        Sheet = AppContext.ChartFormFactory.ActiveForm.MainSheetView
+    End Sub
+
+    ''' <summary>Gives the saved columns their fitted widths.</summary>
+    Public Overrides Sub PerformAction(ByVal sender As Object)
+        StateSaved = True
+        For R As Integer = 1 To mState.RangeCount
+            Dim C1 As Integer = 0
+            For C As Integer = mState.Entries(R).FirstColumn To mState.Entries(R).LastColumn
+                Sheet.SetColumnWidth(C, mState.Entries(R).FitWidths(C1))
+                ApplyColumnWidth(C, mState.Entries(R).FitWidths(C1))
+                C1 = C1 + 1
+            Next
+        Next
+    End Sub
+
     ''' <summary>
     ''' Saves the widths of every selection range if any of them holds ColumnIndex, otherwise only
     ''' ColumnIndex. Returns False when every saved width equals its autofit width.

@@ -10,6 +10,10 @@ Friend NotInheritable Class ResizeUndoAction
     Private bUndo As Boolean 'Flag to check the Undo
     Private iCount As Integer
     Private iColumnCount, iRowCount As Integer
+    ''' <summary>What the resize does: 0 defaults, 1 data and titles, 2 data only.</summary>
+    Friend Sub New(ByVal doWhat As Integer)
+        iCount = doWhat
+    End Sub
 #End Region
 #Region "UndoSaveState"
     'UndoSaveState

@@ -15,6 +15,11 @@ Friend NotInheritable Class SelectionUndoAction3
     Private columnInfo As ColumnClipInfoRange
     Private cellInfo As CellInfoRange
 
+    ''' <summary>Keeps the selection of sheet (or its active cell) so that the change to it can be undone.</summary>
+    Friend Sub New(ByVal sheet As SheetView)
+        Me.sheet = sheet
+    End Sub
+
     Protected Overrides Function SaveUndoState() As Boolean
         If sheet IsNot Nothing Then
             ' The range is captured once: the first selection, or the active cell when nothing is
