@@ -32,6 +32,15 @@ Partial Friend NotInheritable Class ColumnWidthUndoAction2
         Next
     End Sub
 
+    ''' <summary>The data sheet and its mirror (the variable sheet above it) keep the same column widths.</summary>
+    Private Sub ApplyColumnWidth(ByVal column As Integer, ByVal width As Integer)
+        If Sheet Is AppContext.ChartFormFactory.ActiveForm.DataSheet Then
+            AppContext.ChartFormFactory.ActiveForm.MirrorSheet.SetColumnWidth(column, width)
+        ElseIf Sheet Is AppContext.ChartFormFactory.ActiveForm.MirrorSheet Then
+            AppContext.ChartFormFactory.ActiveForm.DataSheet.SetColumnWidth(column, width)
+        End If
+    End Sub
+
     ''' <summary>
     ''' Saves the widths of every selection range if any of them holds ColumnIndex, otherwise only
     ''' ColumnIndex. Returns False when every saved width equals its autofit width.

@@ -14,6 +14,10 @@ Friend NotInheritable Class ResizeUndoAction
     Friend Sub New(ByVal doWhat As Integer)
         iCount = doWhat
     End Sub
+
+    Public Overrides Sub PerformAction(ByVal sender As Object)
+        AppContext.ActiveForm.ActiveForm().ResizeRowsColsAuto(iCount, True)
+    End Sub
 #End Region
 #Region "UndoSaveState"
     'UndoSaveState
