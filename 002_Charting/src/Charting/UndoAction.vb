@@ -21,6 +21,22 @@ Namespace Charting
         Private m_font0 As Font
         Private m_foreColor0 As Color
 
+        ''' <summary>Gives the columns of the selection font and foreColor.</summary>
+        Friend Sub New(ByVal font As Font, ByVal foreColor As Color)
+            m_font0 = font
+            m_foreColor0 = foreColor
+        End Sub
+
+        Public Overrides Sub PerformAction(ByVal sender As Object)
+            m_bSaveStyle = True
+            For delta As Integer = 0 To m_noOfRanges
+                For delta3 As Integer = 0 To m_cellRange(delta).ColumnCount - 1
+                    AppContext.ChartFormFactory.ActiveForm.ActiveSheet.Columns(m_cellRange(delta).Column + delta3).Font = m_font0
+                    AppContext.ChartFormFactory.ActiveForm.ActiveSheet.Columns(m_cellRange(delta).Column + delta3).ForeColor = m_foreColor0
+                Next
+            Next
+        End Sub
+
         Protected Overrides Function SaveUndoState() As Boolean
 
             If Not m_bSaveStyle Then

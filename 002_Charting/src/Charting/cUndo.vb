@@ -188,6 +188,13 @@ Friend NotInheritable Class MultiRangeUndoAction
     ''' <summary>選択されたインデックス一覧</summary>
     Private SelectedIndices() As Integer
 
+    ''' <summary>Recalculates the count variables of columns (1-based, from 1); recalc marks a recalculation of every formula variable.</summary>
+    Friend Sub New(ByVal columns() As Integer, ByVal count As Integer, ByVal recalc As Boolean)
+        ColumnIndices = columns
+        _rangeCount = count
+        bRecal = recalc
+    End Sub
+
 
     ''' ------------------------------------------------------------------------------------------------------------
     ''' <summary>
@@ -315,6 +322,12 @@ Friend NotInheritable Class MultiRangeTransformUndoAction
 
     ''' <summary>Undo対象Selection数</summary>
     Friend _rangeCount As Integer
+
+    ''' <summary>Transforms the count variables of columns (1-based, from 1).</summary>
+    Friend Sub New(ByVal columns() As Integer, ByVal count As Integer)
+        ColumnIndices = columns
+        _rangeCount = count
+    End Sub
 
 
     ''' ------------------------------------------------------------------------------------------------------------
