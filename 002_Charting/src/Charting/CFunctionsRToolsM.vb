@@ -111,9 +111,9 @@ Namespace Charting
 
                 o = AppContext.ChartFormFactory.ActiveForm().GetSheetView()
                 For i As Integer = 1 To iCount
-                    clsWrToDskR.WriteNumber(oCells(i).obsIndex)
-                    clsWrToDskR.WriteNumber(oCells(i).varIndex)
-                    ExportHelpers.WriteVariant(clsWrToDskR, oCells(i).cellValue)
+                    clsWrToDskR.WriteNumber(oCells(i).erow)
+                    clsWrToDskR.WriteNumber(oCells(i).ecol)
+                    ExportHelpers.WriteVariant(clsWrToDskR, oCells(i).orig)
                 Next
                 o = Nothing
                 lGood = clsWrToDskR.Close()

@@ -375,6 +375,12 @@ Friend NotInheritable Class SelectionUndoAction2 : Inherits UndoAction
         selCellRange = range
     End Sub
 
+    ''' <summary>Writes the cells' old values to a file that Undo reads back.</summary>
+    Protected Overrides Function SaveUndoState() As Boolean
+        If clipText = "" Then clipText = SheetExportHelpers.ExportFilterRows(snapshotCount, cellSnapshots)
+        Return clipText <> ""
+    End Function
+
     Public Overrides Sub PerformAction(ByVal sender As Object)
         For i As Integer = 1 To snapshotCount
             ExportHelpers.SetCellValueSafe(My.Forms.ActiveForm.X_Data_View(), cellSnapshots(i).erow, cellSnapshots(i).ecol, cellSnapshots(i).Rep)
