@@ -11,26 +11,26 @@ namespace FarPoint.Win.Spread
         readonly SheetView sheet; readonly CellStore store;
         internal Cell(SheetView sheet, CellStore store, int row, int column) : this(sheet, store, row, column, row, column) { }
         internal Cell(SheetView sheet, CellStore store, int row, int column, int row2, int column2)
-        { this.sheet = sheet; this.store = store; Row = row; Column = column; Row2 = row2; Column2 = column2; }
-        public int Row { get; }
-        public int Column { get; }
-        public int Row2 { get; }
-        public int Column2 { get; }
-        CellData Data => store.Get(Row, Column);
+        { this.sheet = sheet; this.store = store; r1 = row; c1 = column; r2 = row2; c2 = column2; }
+        readonly int r1, c1, r2, c2;
+        /// <summary>The (first) row and column of the cell, as the program reads them: Cell.Row.Index.</summary>
+        public Row Row => new Row(sheet, r1);
+        public Column Column => new Column(sheet, c1);
+        CellData Data => store.Get(r1, c1);
         void Each(Action<CellData> set)
         {
-            for (int r = Row; r <= Row2; r++) for (int c = Column; c <= Column2; c++) set(store.GetOrAdd(r, c));
+            for (int r = r1; r <= r2; r++) for (int c = c1; c <= c2; c++) set(store.GetOrAdd(r, c));
             sheet?.owner?.Invalidate();
         }
         public object Value
         {
             get => Data?.Value;
-            set { if (store == sheet.store) for (int r = Row; r <= Row2; r++) for (int c = Column; c <= Column2; c++) sheet.Set(r, c, value); else Each(d => d.Value = value); }
+            set { if (store == sheet.store) for (int r = r1; r <= r2; r++) for (int c = c1; c <= c2; c++) sheet.Set(r, c, value); else Each(d => d.Value = value); }
         }
         public string Text
         {
-            get => store == sheet.store ? sheet.GetText(Row, Column) : SheetView.FormatText(Data?.Value);
-            set { if (store == sheet.store) { for (int r = Row; r <= Row2; r++) for (int c = Column; c <= Column2; c++) sheet.SetText(r, c, value); } else Value = value; }
+            get => store == sheet.store ? sheet.GetText(r1, c1) : SheetView.FormatText(Data?.Value);
+            set { if (store == sheet.store) { for (int r = r1; r <= r2; r++) for (int c = c1; c <= c2; c++) sheet.SetText(r, c, value); } else Value = value; }
         }
         public string Formula { get => Data?.Formula ?? ""; set => Each(d => d.Formula = value); }
         public string Note { get => Data?.Note; set => Each(d => d.Note = value); }
@@ -45,8 +45,8 @@ namespace FarPoint.Win.Spread
         /// <summary>What draws the cell (header cells: a header renderer).</summary>
         public object Renderer { get => Data?.Renderer; set => Each(d => d.Renderer = value); }
         public object Editor { get => Data?.Editor; set => Each(d => d.Editor = value); }
-        public int ColumnSpan { get => Data?.ColumnSpan ?? 1; set => store.GetOrAdd(Row, Column).ColumnSpan = value; }
-        public int RowSpan { get => Data?.RowSpan ?? 1; set => store.GetOrAdd(Row, Column).RowSpan = value; }
+        public int ColumnSpan { get => Data?.ColumnSpan ?? 1; set => store.GetOrAdd(r1, c1).ColumnSpan = value; }
+        public int RowSpan { get => Data?.RowSpan ?? 1; set => store.GetOrAdd(r1, c1).RowSpan = value; }
         public void ResetBackColor() => Each(d => d.BackColor = null);
     }
 
