@@ -16,7 +16,10 @@ namespace Extreme.Mathematics.Curves
             this.parameters = new CurveParameterCollection(this, new double[parameterCount]);
         }
 
-        /// <summary>Initializes a curve with a copy of the given parameters (none when the array is null).</summary>
+        /// <summary>
+        /// Initializes a curve with a copy of the given parameters (none when the array is null). The
+        /// parameters stay writable whatever the flag: a linear combination's Add writes them.
+        /// </summary>
         internal Curve(double[] parameters, bool readOnly)
         {
             this.parameters = new CurveParameterCollection(this,

@@ -88,7 +88,8 @@ namespace Extreme.Mathematics.Curves
             Vector weights = WeightVector;
             double lambda = 1e-3;
             double sum = SumOfSquares(weights);
-            for (int iteration = 0; iteration < 200; iteration++)
+            bool converged = false;
+            for (int iteration = 0; iteration < 200 && !converged; iteration++)
             {
                 double[,] a = NormalEquations(weights, p);
                 double[] old = curve.Parameters.ToArray();
@@ -108,8 +109,7 @@ namespace Extreme.Mathematics.Curves
                         double change = sum - trial;
                         sum = trial;
                         lambda = Math.Max(lambda / 10, 1e-12);
-                        if (change <= 1e-14 * (1 + sum))
-                            iteration = int.MaxValue - 1;
+                        converged = change <= 1e-14 * (1 + sum);
                         break;
                     }
                     lambda *= 10;
