@@ -35,7 +35,7 @@ Namespace Charting
             'Act depending on what type of data or command is on the right-hand side.
             If TargetPath = StringTable2.GetText(172067) Then
 
-                PrimaryRecords(ColumnCount).TermType = 3
+                PrimaryRecords(ColumnCount).VarType = 3
 
             Else
                 If Left(TargetPath, 1) <> StringTable2.GetText(498776) Then 'Else, check if it is the name of a column
@@ -56,7 +56,7 @@ Namespace Charting
                 End If
 
                 If TargetPath = StringTable2.GetText(172067) Then
-                    PrimaryRecords(ColumnCount).TermType = 3
+                    PrimaryRecords(ColumnCount).VarType = 3
                 ElseIf Left(TargetPath, 1) = StringTable2.GetText(498776) Then
                     'This is a column, so get the column number.
                     StartIndex = Len(TargetPath)
@@ -70,8 +70,8 @@ Namespace Charting
                         _errorMessage = ReportSettings.Messages(519) & StringTable2.GetText(50052) & TargetPath
                         Exit Sub
                     End If
-                    PrimaryRecords(ColumnCount).Value = Longitude
-                    PrimaryRecords(ColumnCount).TermType = 2
+                    PrimaryRecords(ColumnCount).NewValue = Longitude
+                    PrimaryRecords(ColumnCount).VarType = 2
                     ' Every column reference adds an entry to ExtraValues starting at index 1, so
                     ' element 0 stays unused.
                     RowCount += 1
@@ -85,18 +85,18 @@ Namespace Charting
                         _errorMessage = ReportSettings.Messages(520) & StringTable2.GetText(50052) & TargetPath
                         Exit Sub
                     End If
-                    PrimaryRecords(ColumnCount).Value = KeyNames(CInt(MathHelper.ParseIntegerPart(Mid(TargetPath, 2, 3))))
-                    ' An empty key name gets the same TermType (3) as the first comparison above.
-                    If PrimaryRecords(ColumnCount).Value = "" Then
-                        PrimaryRecords(ColumnCount).TermType = 3
+                    PrimaryRecords(ColumnCount).NewValue = KeyNames(CInt(MathHelper.ParseIntegerPart(Mid(TargetPath, 2, 3))))
+                    ' An empty key name gets the same VarType (3) as the first comparison above.
+                    If PrimaryRecords(ColumnCount).NewValue = "" Then
+                        PrimaryRecords(ColumnCount).VarType = 3
 
                     Else
-                        PrimaryRecords(ColumnCount).TermType = 1
+                        PrimaryRecords(ColumnCount).VarType = 1
                     End If
                     'This is numeric
                 ElseIf InStr(StringTable2.GetText(523403) & ReportSettings.Separator & StringTable2.GetText(523408), Left(Trim(TargetPath), 1)) > 0 Then
-                    PrimaryRecords(ColumnCount).Value = MathHelper.ReadDouble(TargetPath)
-                    PrimaryRecords(ColumnCount).TermType = 0
+                    PrimaryRecords(ColumnCount).NewValue = MathHelper.ReadDouble(TargetPath)
+                    PrimaryRecords(ColumnCount).VarType = 0
                     'We assume the rest is in error.
                 ElseIf Len(TargetPath) <= 1 Then 'Error
                     _errorMessage = ReportSettings.Messages(520) & StringTable2.GetText(50052) & TargetPath
@@ -109,11 +109,11 @@ Namespace Charting
             LabelText = Trim(Left(FooterText, OffsetX - 1))
 
             If UCase(LabelText) = StringTable2.GetText(523429) Then
-                PrimaryRecords(ColumnCount).Operation = 1
-                PrimaryRecords(ColumnCount).TermOp(1) = 2
+                PrimaryRecords(ColumnCount).SelCri = 1
+                PrimaryRecords(ColumnCount).CriArray(1) = 2
             ElseIf UCase(LabelText) = StringTable2.GetText(185264) Then
-                PrimaryRecords(ColumnCount).Operation = 1
-                PrimaryRecords(ColumnCount).TermOp(1) = 3
+                PrimaryRecords(ColumnCount).SelCri = 1
+                PrimaryRecords(ColumnCount).CriArray(1) = 3
             Else
                 ' Only the first occurrence is used, so in "a-b-c" the left term is "a" and the
                 ' right term is "b-c".
@@ -122,7 +122,7 @@ Namespace Charting
                     _errorMessage = ReportSettings.Messages(520)
                     Exit Sub
                 ElseIf MaxItems > 0 And MaxItems <> 1 And MaxItems <> Len(LabelText) Then 'we have formula!
-                    PrimaryRecords(ColumnCount).Operation = 2
+                    PrimaryRecords(ColumnCount).SelCri = 2
                     TitleText = Trim(Left(LabelText, MaxItems - 1))
                     RetryLimit = 1
                     ParseSegment()
@@ -132,7 +132,7 @@ Namespace Charting
                     ParseSegment()
                     If Len(_errorMessage) > 0 Then Exit Sub
                 Else
-                    PrimaryRecords(ColumnCount).Operation = 1
+                    PrimaryRecords(ColumnCount).SelCri = 1
                     ' With no operator, the whole text is the single term.
                     If MaxItems = 0 Then
                         TitleText = Trim(LabelText)
@@ -144,12 +144,12 @@ Namespace Charting
                         RetryLimit = 1
                         ParseSegment()
                         If Len(_errorMessage) > 0 Then Exit Sub
-                        ' A leading operator gives 4 for a numeric term (TermOp 0) and 6
+                        ' A leading operator gives 4 for a numeric term (CriArray 0) and 6
                         ' otherwise.
-                        If PrimaryRecords(ColumnCount).TermOp(1) = 0 Then
-                            PrimaryRecords(ColumnCount).TermOp(1) = 4
+                        If PrimaryRecords(ColumnCount).CriArray(1) = 0 Then
+                            PrimaryRecords(ColumnCount).CriArray(1) = 4
                         Else
-                            PrimaryRecords(ColumnCount).TermOp(1) = 6
+                            PrimaryRecords(ColumnCount).CriArray(1) = 6
                         End If
                     Else
                         ' This branch is reached only when the operator is the last character. It
@@ -158,10 +158,10 @@ Namespace Charting
                         RetryLimit = 1
                         ParseSegment()
                         If Len(_errorMessage) > 0 Then Exit Sub
-                        If PrimaryRecords(ColumnCount).TermOp(1) = 0 Then
-                            PrimaryRecords(ColumnCount).TermOp(1) = 5
+                        If PrimaryRecords(ColumnCount).CriArray(1) = 0 Then
+                            PrimaryRecords(ColumnCount).CriArray(1) = 5
                         Else
-                            PrimaryRecords(ColumnCount).TermOp(1) = 7
+                            PrimaryRecords(ColumnCount).CriArray(1) = 7
                         End If
                     End If
                 End If
@@ -179,11 +179,11 @@ Namespace Charting
                     _errorMessage = ReportSettings.Messages(522)
                     Exit Sub
                 End If
-                PrimaryRecords(ColumnCount).Terms(RetryLimit) = KeyNames(CInt(MathHelper.ParseIntegerPart(Mid(TitleText, 2, 3))))
-                PrimaryRecords(ColumnCount).TermOp(RetryLimit) = 1
+                PrimaryRecords(ColumnCount).ValArray(RetryLimit) = KeyNames(CInt(MathHelper.ParseIntegerPart(Mid(TitleText, 2, 3))))
+                PrimaryRecords(ColumnCount).CriArray(RetryLimit) = 1
             ElseIf InStr(StringTable2.GetText(523403) & ReportSettings.Separator & StringTable2.GetText(523408), Left(Trim(TitleText), 1)) > 0 Then
-                PrimaryRecords(ColumnCount).TermOp(RetryLimit) = 0
-                PrimaryRecords(ColumnCount).Terms(RetryLimit) = MathHelper.ReadDouble(TitleText)
+                PrimaryRecords(ColumnCount).CriArray(RetryLimit) = 0
+                PrimaryRecords(ColumnCount).ValArray(RetryLimit) = MathHelper.ReadDouble(TitleText)
             Else
                 ' Empty text is accepted as an empty non-numeric term. Any other unrecognised text
                 ' is an error.
@@ -191,8 +191,8 @@ Namespace Charting
                     _errorMessage = ReportSettings.Messages(520) & StringTable2.GetText(50052) & TitleText
                     Exit Sub
                 End If
-                PrimaryRecords(ColumnCount).TermOp(RetryLimit) = 1
-                PrimaryRecords(ColumnCount).Terms(RetryLimit) = ""
+                PrimaryRecords(ColumnCount).CriArray(RetryLimit) = 1
+                PrimaryRecords(ColumnCount).ValArray(RetryLimit) = ""
             End If
         End Sub
 

@@ -44,6 +44,13 @@ Partial Module ImportSettings
     ''' <summary>The display format of the values of a variable selection.</summary>
     Enum ValueFormat
         General = 0
+        ' The states of a transformation row: a parsed formula (its cells are calculated), a
+        ' comment, a formula that did not parse, and one that reads its own result.
+        Valid
+        Comment
+        Invalid
+        Circular
+        Calculated = Valid
     End Enum
 
     ''' <summary>

@@ -35,6 +35,12 @@ Namespace Charting
 			Array.Sort(v, 1, N)
 		End Sub
 
+		''' <summary>Sorts the whole numbers v(1..N) into ascending order in place; slot 0 is not touched.</summary>
+		Public Sub SortArray(ByVal N As Integer, ByRef v() As Integer)
+			If N <= 1 Then Return
+			Array.Sort(v, 1, N)
+		End Sub
+
 	End Module
 
 End Namespace
