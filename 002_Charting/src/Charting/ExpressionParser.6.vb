@@ -300,6 +300,101 @@ Partial Friend NotInheritable Class ExpressionParser
             DeferredList(TableIndex) = -1.7E+308
         Next TableIndex
     End Sub
+
+    ' The rank, normal-score and standardizing transforms. Like the other program transforms they
+    ' read the variable from TaskQueue(1..FillLevel) and write the result to DeferredList; a missing
+    ' value (-1.7E+308, text or empty) stays missing and is left out of the ranks and the moments.
+
+    ''' <summary>Reads the valid numbers of TaskQueue: their values and rows, 1-based.</summary>
+    Private Function CollectValidNumbers(ByRef values() As Double, ByRef rows() As Integer) As Integer
+        Dim n As Integer = 0
+        ReDim values(FillLevel)
+        ReDim rows(FillLevel)
+        For row As Integer = 1 To FillLevel
+            DeferredList(row) = -1.7E+308
+            Select Case VarType(TaskQueue(row))
+                Case VariantType.Short, VariantType.Integer, VariantType.Long, _
+                     VariantType.Single, VariantType.Double, VariantType.Decimal
+                    If CDbl(TaskQueue(row)) <> -1.7E+308 Then
+                        n += 1
+                        values(n) = CDbl(TaskQueue(row))
+                        rows(n) = row
+                    End If
+            End Select
+        Next row
+        Return n
+    End Function
+
+    ''' <summary>
+    ''' The ranks of the n values, ascending from 1; tied values share the mean of their ranks,
+    ''' e.g. 4, 7, 7, 9 rank 1, 2.5, 2.5, 4.
+    ''' </summary>
+    Private Function AverageRanks(ByVal n As Integer, ByVal values() As Double) As Double()
+        Dim order() As Integer = Nothing
+        Dim ranks(n) As Double
+        ReDim order(n)
+        RankUtilities.SortIndices2(n, values, order)
+        Dim first As Integer = 1
+        Do While first <= n
+            Dim last As Integer = first
+            Do While last < n AndAlso values(order(last + 1)) = values(order(first))
+                last += 1
+            Loop
+            For k As Integer = first To last
+                ranks(order(k)) = (first + last) / 2.0
+            Next k
+            first = last + 1
+        Loop
+        Return ranks
+    End Function
+
+    Private Sub AssignAverageRanks() 'RANK_
+        Dim values() As Double = Nothing
+        Dim rows() As Integer = Nothing
+        Dim n As Integer = CollectValidNumbers(values, rows)
+        Dim ranks() As Double = AverageRanks(n, values)
+        For k As Integer = 1 To n
+            DeferredList(rows(k)) = ranks(k)
+        Next k
+    End Sub
+
+    ''' <summary>
+    ''' Normal scores of the ranks (Blom): the normal quantile of (rank - 3/8) / (n + 1/4).
+    ''' </summary>
+    Private Sub ConvertRanksToNormalScores() 'NSCORE_
+        Dim values() As Double = Nothing
+        Dim rows() As Integer = Nothing
+        Dim n As Integer = CollectValidNumbers(values, rows)
+        Dim ranks() As Double = AverageRanks(n, values)
+        For k As Integer = 1 To n
+            DeferredList(rows(k)) = MathHelper2.InverseNormal((ranks(k) - 0.375) / (n + 0.25))
+        Next k
+    End Sub
+
+    ''' <summary>
+    ''' (value - mean) / standard deviation (divisor n - 1). Fewer than two values, or no spread,
+    ''' leave the variable missing.
+    ''' </summary>
+    Private Sub Standardize() 'STANDARDIZE_
+        Dim values() As Double = Nothing
+        Dim rows() As Integer = Nothing
+        Dim n As Integer = CollectValidNumbers(values, rows)
+        If n < 2 Then Return
+        Dim mean As Double = 0
+        For k As Integer = 1 To n
+            mean += values(k)
+        Next k
+        mean /= n
+        Dim ss As Double = 0
+        For k As Integer = 1 To n
+            ss += (values(k) - mean) ^ 2
+        Next k
+        Dim sd As Double = Math.Sqrt(ss / (n - 1))
+        If sd = 0 Then Return
+        For k As Integer = 1 To n
+            DeferredList(rows(k)) = (values(k) - mean) / sd
+        Next k
+    End Sub
 #End Region
 
 #End Region
