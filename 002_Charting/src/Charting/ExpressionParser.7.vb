@@ -263,6 +263,23 @@ Partial Friend NotInheritable Class ExpressionParser
     End Sub
 
 
+    ''' <summary>
+    ''' One more pass of running medians: the last pass's result (DeferredList) becomes the input
+    ''' (ObjectItems) and ComputeSlopes smooths it again, leaving in Density how much it changed.
+    ''' </summary>
+    Private Sub RefineSlopes()
+
+        For _searchIndex = 1 To MaxWidth
+
+            ObjectItems(_searchIndex) = DeferredList(_searchIndex)
+
+        Next _searchIndex
+
+        ComputeSlopes()
+
+    End Sub
+
+
     Private Sub EnforceMonotonicity()
 
         ' A pair of equal neighbours that forms a peak or a valley is split; a pair that the
