@@ -10,6 +10,14 @@ Friend NotInheritable Class ResizeUndoAction
     Private bUndo As Boolean 'Flag to check the Undo
     Private iCount As Integer
     Private iColumnCount, iRowCount As Integer
+    ''' <summary>What the resize does: 0 defaults, 1 data and titles, 2 data only.</summary>
+    Friend Sub New(ByVal doWhat As Integer)
+        iCount = doWhat
+    End Sub
+
+    Public Overrides Sub PerformAction(ByVal sender As Object)
+        AppContext.ActiveForm.ActiveForm().ResizeRowsColsAuto(iCount, True)
+    End Sub
 #End Region
 #Region "UndoSaveState"
     'UndoSaveState

@@ -903,7 +903,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                     else
                         return base.GetDiagonal(index, intent);
                 }
-                return new IndexedVector<T>(values, indexes);
+                return new IndexedVector<T>(indexes.Length, values, indexes, 0, 1);
             }
 
             return base.GetDiagonal(index, intent);
@@ -917,7 +917,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// <returns></returns>
         public override LUDecomposition<T> GetLUDecomposition(bool overwriteMatrix)
         {
-            return SparseFactorization<T>.Instance.LUDecompose(this, overwriteMatrix);
+            return DecompositionFactory<T>.Instance.CreateSparseLU(this, overwriteMatrix);
         }
 
         /// <summary>
@@ -926,7 +926,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// <returns></returns>
         public override CholeskyDecomposition<T> GetCholeskyDecomposition(bool overwriteMatrix)
         {
-            return SparseFactorization<T>.Instance.CholeskyDecompose(this, overwriteMatrix);
+            return DecompositionFactory<T>.Instance.CreateSparseCholesky(this, overwriteMatrix);
         }
         #endregion // Decompositions
 
@@ -1171,7 +1171,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                             leftOperation, RowCount, ColumnCount, Operations<T>.One,
                             Structure, MatrixTriangle, MatrixDiagonal,
                             values, rows, pointerB, pointerE,
-                            vector, Operations<T>.Zero, resultVector);
+                            new ArraySlice<T>(vector), Operations<T>.Zero, new ArraySlice<T>(resultVector));
 
                         // Reset input vector
                         for (int j = 0; j < length; j++)
@@ -1211,7 +1211,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                             sparse.RowCount, sparse.ColumnCount, Operations<T>.One,
                             sparse.Structure, sparse.MatrixTriangle, sparse.MatrixDiagonal,
                             sparse.values, sparse.rows, sparse.pointerB, sparse.pointerE,
-                            input, Operations<T>.Zero, output);
+                            new ArraySlice<T>(input), Operations<T>.Zero, new ArraySlice<T>(output));
 
                         // Reset input vector
                         for (int i = 0; i < length; i++)
