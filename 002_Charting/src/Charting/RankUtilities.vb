@@ -580,5 +580,22 @@ LaShift:
 			End Select
 		End Sub
 
+		''' <summary>
+		''' Sorts values(1..N) in place in the order OrderObjectValues gives for the data kind:
+		''' missing first, then numbers ascending, then text.
+		''' </summary>
+		Public Sub SortValues(ByVal Kind As ValueModule.DataKind, ByVal N As Integer, ByRef values() As Object)
+			If N <= 1 Then Return
+			Dim index() As Integer = Nothing
+			OrderObjectValues(1, N, values, index, Kind)
+			Dim sorted(N) As Object
+			For i As Integer = 1 To N
+				sorted(i) = values(index(i))
+			Next i
+			For i As Integer = 1 To N
+				values(i) = sorted(i)
+			Next i
+		End Sub
+
 	End Module
 End Namespace
