@@ -1583,5 +1583,22 @@ Restart:
             SetToolbarState(found)
         End Sub
 
+        ''' <summary>
+        ''' The row of the transformation table that holds variable VarNo's formula, or 0 when the
+        ''' variable has none.
+        ''' </summary>
+        Function FindRowIndex(ByVal VarNo As Integer) As Integer
+            Dim frm As BRAVATRO.GridForm = AppContext.ChartFormFactory.ActiveForm()
+            For i As Integer = 1 To frm.TransformTable.Count
+                If frm.TransformTable.Items(i).VarCount = VarNo Then Return i
+            Next i
+            Return 0
+        End Function
+
+        ''' <summary>Whether variable VarNo is computed by a formula of the transformation table.</summary>
+        Function IsTransformVariable(ByVal VarNo As Integer) As Boolean
+            Return FindRowIndex(VarNo) > 0
+        End Function
+
     End Module
 End Namespace
