@@ -87,8 +87,8 @@ Partial Module ConditionChecker
                     .Context.EvalContexts(0).varNoMax = ExportHelpers.GetVarNoMax()
                     .Context.EvalContexts(0).varNoEnd = .Context.EvalContexts(0).varNoMax
 
-                    .Context.CalcStates(0).errorMessage = ""
-                    .Context.CalcStates(0).errorCode = 0
+                    .Context.CalcStates(0).ErrorText = ""
+                    .Context.CalcStates(0).StatusCode = 0
 
                     If .Context.Filter.NumConditions > 0 Then
 
@@ -108,8 +108,8 @@ Partial Module ConditionChecker
 
                         FormulaParser.ParseFormula(.Context.CalcStates(0), .Context.EvalContexts(0))
 
-                        If (Len(.Context.CalcStates(0).errorMessage) > 0 Or _
-                            .Context.CalcStates(0).errorCode <> 0) Then
+                        If (Len(.Context.CalcStates(0).ErrorText) > 0 Or _
+                            .Context.CalcStates(0).StatusCode <> 0) Then
 
                             GoTo ErrLbL
                         Else
@@ -117,17 +117,17 @@ Partial Module ConditionChecker
                             ' Grows the record array with 50 spare slots, so 80 existing plus 40
                             ' new variables gives 100 + 120 + 50 = 270.
                             If (.Context.EvalContexts(0).varCount + _
-                                .Context.CalcStates(0).varCount) > maxVars Then
-                                maxVars = maxVars + .Context.EvalContexts(0).varCount + .Context.CalcStates(0).varCount + 50
+                                .Context.CalcStates(0).ColumnCount) > maxVars Then
+                                maxVars = maxVars + .Context.EvalContexts(0).varCount + .Context.CalcStates(0).ColumnCount + 50
                                 ReDim Preserve .Context.EvalContexts(0).valueRecords(maxVars)
                             End If
 
                             Dim v As Integer
                             ' New variable numbers are appended after the existing records, using
                             ' 1-based indexes.
-                            For v = 1 To .Context.CalcStates(0).varCount
+                            For v = 1 To .Context.CalcStates(0).ColumnCount
                                 .Context.EvalContexts(0).varCount = .Context.EvalContexts(0).varCount + 1
-                                .Context.EvalContexts(0).valueRecords(.Context.EvalContexts(0).varCount).VarNo = .Context.CalcStates(0).varNos(v)
+                                .Context.EvalContexts(0).valueRecords(.Context.EvalContexts(0).varCount).VarNo = .Context.CalcStates(0).ColumnList(v)
                                 .Context.EvalContexts(0).valueRecords(.Context.EvalContexts(0).varCount).InternalType = BRAVATRO.Enums._InternalType.TextOrNumeric
                             Next
 
@@ -167,7 +167,7 @@ Partial Module ConditionChecker
                 caughtError = True
 
                 ' Pickup the error
-                .Context.CalcStates(0).errorMessage = ex.Message
+                .Context.CalcStates(0).ErrorText = ex.Message
                 .Context.EvalContexts(0).status = 0 ' no good
 
                 GoTo ErrLbL
@@ -205,28 +205,28 @@ ErrLbL:
                     End If
 
                     .Context.Filter.Conditions(cond).HasError = False
-                    .Context.CalcStates(0).errorMessage = ""
-                    .Context.CalcStates(0).errorCode = 0
+                    .Context.CalcStates(0).ErrorText = ""
+                    .Context.CalcStates(0).StatusCode = 0
 
                     .Context.CalcStates(0).formula = FormulaParser.NormalizeFormula(.Context.Filter.Conditions(cond).ConditionString)
                     If .Context.CalcStates(0).formula <> "" Then
 
                         FormulaParser.ParseFormula(.Context.CalcStates(0), .Context.EvalContexts(0))
 
-                        If (Len(.Context.CalcStates(0).errorMessage) > 0 Or _
-                            .Context.CalcStates(0).errorCode <> 0) Then
+                        If (Len(.Context.CalcStates(0).ErrorText) > 0 Or _
+                            .Context.CalcStates(0).StatusCode <> 0) Then
 
                             .Context.Filter.Conditions(cond).HasError = True
                             errorCount = errorCount + 1
                             If errorList = "" Then
-                                errorList = errorCount & StringTable2.GetText(278099) & .Context.CalcStates(0).errorMessage
+                                errorList = errorCount & StringTable2.GetText(278099) & .Context.CalcStates(0).ErrorText
                             Else
-                                errorList = errorList & StringTable2.GetText(175687) & errorCount & StringTable2.GetText(278099) & .Context.CalcStates(0).errorMessage
+                                errorList = errorList & StringTable2.GetText(175687) & errorCount & StringTable2.GetText(278099) & .Context.CalcStates(0).ErrorText
                             End If
 
                             ' A nonzero errorCode makes the message show a single fixed text
                             ' instead of the numbered error list.
-                            If .Context.CalcStates(0).errorCode <> 0 Then
+                            If .Context.CalcStates(0).StatusCode <> 0 Then
                                 fatalError = True
                             End If
                         End If
@@ -249,7 +249,7 @@ ErrLbL:
                     End If
                 Next
             Else
-                errorList = .Context.CalcStates(0).errorMessage
+                errorList = .Context.CalcStates(0).ErrorText
             End If
 
             ' Restore the default cursor
