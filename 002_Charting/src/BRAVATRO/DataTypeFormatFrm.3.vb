@@ -124,7 +124,7 @@ Partial Public NotInheritable Class DataTypeFormatFrm
                 lblZeroExample.ForeColor = ZeroColor
                 lblZeroExample.Text = Format(0.0, ZeroText)
 
-                lblExExample.ForeColor = FormatInfo.ExpColor
+                lblExExample.ForeColor = FormatInfo.DefaultColor
                 lblValueExample.Text = CStr(PosVal)
                 ' The quick-pick buttons are only refreshed for list entries 0 to 4. Special and
                 ' custom leave their captions unchanged.
@@ -203,7 +203,7 @@ Partial Public NotInheritable Class DataTypeFormatFrm
                 lblNumExample.Text = Format(DateVal, PosDateString)
 
                 lblNumExample.ForeColor = DatePosColor
-                lblExExample.ForeColor = FormatDateTime.ExpColor
+                lblExExample.ForeColor = FormatDateTime.DefaultColor
             End If
             ' Every branch ends by showing the mask it used here.
             lblExample.Text = fmtSTR

@@ -1,5 +1,5 @@
 Namespace Charting
-    Friend Module SpreadHelpers
+    Partial Friend Module SpreadHelpers
 
         ''' <summary>
         ''' keyMap and actions are ByRef and are overwritten, so on return they hold the last maps
@@ -327,8 +327,8 @@ Namespace Charting
             For ruleIndex = 1 To ruleSet.RuleCount
                 If MatchesCondition(value,
                                     ruleSet.Rules(ruleIndex)) = True Then
-                    cellColor = ruleSet.Rules(ruleIndex).RuleColor
-                    formatText = ruleSet.Rules(ruleIndex).FormatString
+                    cellColor = ruleSet.Rules(ruleIndex).CellColor
+                    formatText = ruleSet.Rules(ruleIndex).Label
                 End If
             Next
             If cellColor = Nothing Then cellColor = originalColor
