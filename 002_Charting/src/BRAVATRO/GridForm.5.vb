@@ -160,12 +160,11 @@ Partial Public NotInheritable Class GridForm
                     AddHandler item.Click, AddressOf OnComboMenuClick
                 Case MenuHelpers.MenuKind.Data
                     ' Data items whose first two name characters match this string-table entry are
-                    ' handed to MenuHelpers as VariableInfo items instead of getting
-                    ' OnDataMenuClick.
+                    ' attached again as VariableInfo items instead of getting OnDataMenuClick.
                     If (Strings.Left(item.Name, 2) <> StringTable2.GetText(265361)) Then
                         AddHandler item.Click, AddressOf OnDataMenuClick
                     Else
-                        MenuHelpers.AttachHandlers(item, MenuHelpers.MenuKind.VariableInfo)
+                        AttachContextHandlers(item, MenuHelpers.MenuKind.VariableInfo)
                     End If
                 Case MenuHelpers.MenuKind.VariableInfo
                     AddHandler item.Click, AddressOf Constants.VariableInfo_Click
