@@ -31,7 +31,7 @@ Partial Module ToolTipHelper
    ''' Recurses into container controls; only non-container controls with a non-empty tooltip are
    ''' rewritten.
    ''' </summary>
-   Private Sub SetCustomToolTipForAllChildrenControl(ByRef ToolTip1 As System.Windows.Forms.ToolTip, ByRef ControlX As System.Windows.Forms.Control)
+   Public Sub SetTooltipsForm(ByRef ToolTip1 As System.Windows.Forms.ToolTip, ByRef ControlX As System.Windows.Forms.Control)
       Dim ChildControl As System.Windows.Forms.Control
       Dim CurrentToolTip As String
       For Each ChildControl In ControlX.Controls
@@ -42,7 +42,7 @@ Partial Module ToolTipHelper
                ToolTip1.SetToolTip(ChildControl, CurrentToolTip)
             End If
          Else
-            SetCustomToolTipForAllChildrenControl(ToolTip1, ChildControl)
+            SetTooltipsForm(ToolTip1, ChildControl)
          End If
       Next ChildControl
    End Sub
