@@ -15,7 +15,8 @@ namespace FarPoint.Win.Spread
     [System.Flags] public enum ClipboardOptions { NoHeaders = 0, AllHeaders = 3 }
     public enum ClipboardPasteOptions { All, Values, Formatting, Formulas }
     [System.Flags] public enum SelectionBlockOptions { None = 0, Cells = 1, Rows = 2, Columns = 4, Sheet = 8 }
-    public enum ComparisonOperator { None, EqualTo, NotEqualTo, GreaterThan, GreaterThanOrEqualTo, LessThan, LessThanOrEqualTo }
+    // The numbers are those the program writes as numbers (ExportHelpers.ParseConditions: 8 and 9 are its open limits).
+    public enum ComparisonOperator { None = 0, EqualTo = 4, NotEqualTo = 5, GreaterThan = 6, LessThan = 7, GreaterThanOrEqualTo = 8, LessThanOrEqualTo = 9 }
     public enum PrintHeader { Show, Hide }
     public enum PrintType { All, CellRange, CurrentPage, PageRange }
     public enum PrintPageOrder { Auto, DownThenOver, OverThenDown }
