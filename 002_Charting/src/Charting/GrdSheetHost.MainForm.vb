@@ -5,6 +5,11 @@ Partial Module AppContext
         Public Function GetMainForm() As BRAVATRO.GridForm
             Return My.Forms.GridForm
         End Function
+
+        ''' <summary>The active data window: the program has one, the main grid form.</summary>
+        Public Function ActiveForm() As BRAVATRO.GridForm
+            Return GetMainForm()
+        End Function
     End Class
 End Module
 End Namespace
