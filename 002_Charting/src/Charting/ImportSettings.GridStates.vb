@@ -53,5 +53,21 @@ Partial Module ImportSettings
         ExampleSave
     End Enum
 
+    ''' <summary>The data window's find and replace settings and edit state, kept while the window is open.</summary>
+    Structure PreferenceSet
+        Dim FindWhat As String
+        Dim ReplaceWith As String
+        Dim FindCboLst() As String
+        Dim RepCboLst() As String
+        Dim FindTabIndex As Integer
+        Dim FindSCol As Integer
+        Dim MatchCase As CheckState
+        Dim MatchEntireCell As CheckState
+        Dim FrmLoaded As Boolean
+        Dim FloatFlag As Boolean
+        Dim EditKind As Integer
+        Dim OriginalText As String
+    End Structure
+
 End Module
 End Namespace
