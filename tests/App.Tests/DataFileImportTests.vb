@@ -1,0 +1,59 @@
+Imports System.IO
+Imports Charting
+
+Public Class DataFileImportTests
+    <Fact>
+    Public Sub DelimitedTextFileGivesItsValues()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(folder)
+        Try
+            Dim fileName As String = Path.Combine(folder, "data.csv")
+            File.WriteAllText(fileName, "x,y" & vbLf & "1.5,a" & vbLf & "2,b" & vbLf)
+            Dim f As New DataFile
+            Assert.True(f.Open(FileHelpers.StorageFormat.TextInput, fileName, True))
+            Dim rows As New List(Of String())
+            Do While Not f.IsEndOfFile()
+                Dim fields() As String = Nothing
+                LineParser.ParseFields(f.ReadLine(), ",", fields)
+                rows.Add(fields)
+            Loop
+            Assert.True(f.Close())
+            Assert.Equal(3, rows.Count)
+            Assert.Equal("y", rows(0)(2))
+            Assert.Equal(1.5, Double.Parse(rows(1)(1), Globalization.CultureInfo.InvariantCulture))
+            Assert.Equal("b", rows(2)(2))
+        Finally
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub VariantsComeBackInTheirTypesFromABinaryFile()
+        Dim fileName As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Try
+            Dim f As New DataFile
+            Assert.True(f.Open(FileHelpers.StorageFormat.BinaryOutput, fileName, True))
+            For Each v As Object In New Object() {CShort(3), 2.25, "abc", Nothing}
+                FileHelpers.WriteDataFileVariant(f, v)
+            Next
+            f.Close()
+            Assert.True(f.Open(FileHelpers.StorageFormat.BinaryInput, fileName, True))
+            Dim got As New List(Of Object)
+            Do While Not f.IsEndOfFile()
+                Dim v As Object = "unset"
+                FileHelpers.ReadDataFileVariant(f, v)
+                got.Add(v)
+            Loop
+            f.Close()
+            Assert.Equal(New Object() {CShort(3), 2.25, "abc", Nothing}, got.ToArray())
+        Finally
+            File.Delete(fileName)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ReadingAMissingFileDoesNotOpen()
+        Dim f As New DataFile
+        Assert.False(f.Open(FileHelpers.StorageFormat.TextInput, Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "none.txt"), True))
+    End Sub
+End Class
