@@ -440,6 +440,7 @@ Partial Module Statistics
         Public HeartStats As HeartStatsType
         Public HeartStdDev As HeartStdDevType
         Public HieAbsd As Double
+        ' Read as StatisticalRecords.HypoType by the callers; Object until StatisticalRecords.vb is in the build.
         Public Hypotheses() As Object
         Public HypothesisCount As Integer
         Public HypothesizedValue As Double
@@ -1150,9 +1151,9 @@ Partial Module Statistics
         Public df() As MLDFType
         Public FormError As String
         Public InModel As String
-        Public Intercept As Double
-        Public MaxOrder As Double
-        Public NoInt As Double
+        Public Intercept As Integer
+        Public MaxOrder As Integer
+        Public NoInt As Integer
         Public NumTerms As Integer
         Public NumXs As Integer
         Public NumXVars As Integer
@@ -1200,7 +1201,7 @@ Partial Module Statistics
     ''' </summary>
     Public Structure MRSubMDLType
         Implements ICloneable
-        Public i() As Double
+        Public i() As Integer
         Public Mat As RegressionTypes.MRMatType
         Public Mdl As MdlModelType
         Public NumActiveXs As Integer
@@ -1208,7 +1209,7 @@ Partial Module Statistics
         Public Function Clone() As Object Implements ICloneable.Clone
             Dim copy As MRSubMDLType = DirectCast(MemberwiseClone(), MRSubMDLType)
             If i IsNot Nothing Then
-                copy.i = CType(i.Clone(), Double())
+                copy.i = CType(i.Clone(), Integer())
             End If
             copy.Mdl = CType(Mdl.Clone(), MdlModelType)
             Return copy
@@ -1223,10 +1224,10 @@ Partial Module Statistics
         Public Active As Integer
         Public Label As String
         Public LSMean() As LinTestType
-        Public Lvl() As Double
-        Public NameVars() As Double
+        Public Lvl() As Integer
+        Public NameVars() As String
         Public NumVars As Integer
-        Public Term As Double
+        Public Term As Integer
         Public Type As Integer
         Public V As ClassVarsType
         Public VarId() As Integer
@@ -1240,10 +1241,10 @@ Partial Module Statistics
                 Next
             End If
             If Lvl IsNot Nothing Then
-                copy.Lvl = CType(Lvl.Clone(), Double())
+                copy.Lvl = CType(Lvl.Clone(), Integer())
             End If
             If NameVars IsNot Nothing Then
-                copy.NameVars = CType(NameVars.Clone(), Double())
+                copy.NameVars = CType(NameVars.Clone(), String())
             End If
             copy.V = CType(V.Clone(), ClassVarsType)
             If VarId IsNot Nothing Then
@@ -1287,7 +1288,7 @@ Partial Module Statistics
         Public C As ContrastType
         Public L As MatDataType
         Public Ls As LsType
-        Public Name As Double
+        Public Name As String
 
         Public Function Clone() As Object Implements ICloneable.Clone
             Dim copy As LinTestType = DirectCast(MemberwiseClone(), LinTestType)
@@ -1345,7 +1346,7 @@ Partial Module Statistics
         Public BestValue As Double
         Public Candidates() As Double
         Public Fitness() As Double
-        Public Generation As Double
+        Public Generation As Integer
         Public GridCount As Integer
         Public GridLikelihood() As Double
         Public GridScore() As Double
@@ -1466,7 +1467,7 @@ Partial Module Statistics
     Public Structure TermType
         Implements ICloneable
         Public Active As Integer
-        Public df() As Double
+        Public df() As Integer
         Public LogLike As Double
         Public Name As String
         Public NameCase As String
@@ -1475,7 +1476,7 @@ Partial Module Statistics
         Public NumVars As Integer
         Public Order As Integer
         Public R2 As Double
-        Public SubTerms() As Double
+        Public SubTerms() As Integer
         Public Type As Integer
         Public V As ClassVarsType
         Public VarId() As Integer
@@ -1483,10 +1484,10 @@ Partial Module Statistics
         Public Function Clone() As Object Implements ICloneable.Clone
             Dim copy As TermType = DirectCast(MemberwiseClone(), TermType)
             If df IsNot Nothing Then
-                copy.df = CType(df.Clone(), Double())
+                copy.df = CType(df.Clone(), Integer())
             End If
             If SubTerms IsNot Nothing Then
-                copy.SubTerms = CType(SubTerms.Clone(), Double())
+                copy.SubTerms = CType(SubTerms.Clone(), Integer())
             End If
             copy.V = CType(V.Clone(), ClassVarsType)
             If VarId IsNot Nothing Then
@@ -1498,7 +1499,7 @@ Partial Module Statistics
 
     Public Structure ClassVarsType
         Implements ICloneable
-        Public ClassLvl() As Double
+        Public ClassLvl() As Integer
         Public ClassVarId() As Integer
         Public NumClassVars As Integer
         Public NumLevels As Integer
@@ -1506,7 +1507,7 @@ Partial Module Statistics
         Public Function Clone() As Object Implements ICloneable.Clone
             Dim copy As ClassVarsType = DirectCast(MemberwiseClone(), ClassVarsType)
             If ClassLvl IsNot Nothing Then
-                copy.ClassLvl = CType(ClassLvl.Clone(), Double())
+                copy.ClassLvl = CType(ClassLvl.Clone(), Integer())
             End If
             If ClassVarId IsNot Nothing Then
                 copy.ClassVarId = CType(ClassVarId.Clone(), Integer())
