@@ -1205,6 +1205,8 @@ Partial Module Statistics
         Public Mat As RegressionTypes.MRMatType
         Public Mdl As MdlModelType
         Public NumActiveXs As Integer
+        Public R2 As Double
+        Public R2Best As Double
 
         Public Function Clone() As Object Implements ICloneable.Clone
             Dim copy As MRSubMDLType = DirectCast(MemberwiseClone(), MRSubMDLType)
