@@ -13,20 +13,20 @@ Partial Module Statistics
         Public AlphaValue As Double
         Public AlternativeType As Double
         Public AnovaFlag As Integer
-        Public ApplyEditFormats As Double
+        Public ApplyEditFormats As Integer
         Public ArCL As Double
         Public B1 As Double
         Public B2 As Double
-        Public Bargraph_Plot As Double
+        Public Bargraph_Plot As Integer
         Public BayesianFlag As Integer
-        Public BorderThicknessDesignTable As Double
+        Public BorderThicknessDesignTable As Integer
         Public CaFlag As Integer
-        Public Calc1Phat As Double
+        Public Calc1Phat As Integer
         Public Calc1Val As Double
-        Public Calc2Phat As Double
-        Public CalcTest1 As Double
-        Public CalcTest2 As Double
-        Public CalcTest3 As Double
+        Public Calc2Phat As Integer
+        Public CalcTest1 As Integer
+        Public CalcTest2 As Integer
+        Public CalcTest3 As Integer
         Public Calculated As Double
         Public Caption As String
         Public CauseFlag As Integer
@@ -82,11 +82,11 @@ Partial Module Statistics
         Public ChkVarPooledT As Integer
         Public ChkWtdOddsScript As Integer
         Public ChkZTest As Integer
-        Public CI_Assumptions As Double
-        Public CI_Instructions As Double
-        Public CI_Method As Double
-        Public CI_Results As Double
-        Public CIDisplay As Double
+        Public CI_Assumptions As Integer
+        Public CI_Instructions As Integer
+        Public CI_Method As Integer
+        Public CI_Results As Integer
+        Public CIDisplay As Integer
         Public CmbAdjustmentList As Integer
         Public CmbAdjustmentList3 As Integer
         Public CmbCompList As Integer
@@ -95,15 +95,15 @@ Partial Module Statistics
         Public Col1Proportion As Double
         Public Col1Total As Double
         Public Col2Total As Double
-        Public ColHead1 As Double
-        Public ColHead2 As Double
+        Public ColHead1 As String
+        Public ColHead2 As String
         Public ColumnFlag As Integer
-        Public ColumnHeading As Double
+        Public ColumnHeading As String
         Public ColumnIndex As Integer
         Public ColumnLabel1 As String
         Public ColumnLabel2 As String
-        Public ColumnVariable As Double
-        Public ConCI As Double
+        Public ColumnVariable As String
+        Public ConCI As EquivalenceTests.ConLimType
         Public Condition1 As Integer
         Public Condition10 As Integer
         Public Condition11 As Integer
@@ -176,26 +176,26 @@ Partial Module Statistics
         Public Condition7 As Integer
         Public Condition8 As Integer
         Public Condition9 As Integer
-        Public ConditionsTitle As Double
+        Public ConditionsTitle As Integer
         Public ConfidenceOption As Double
         Public ConfidenceTitle As String
         Public ConfLevelList As Integer
-        Public ConLim0 As Double
-        Public ConLim1 As Double
-        Public ConLim103 As Double
-        Public ConLim119 As Double
-        Public ConLim120 As Double
-        Public ConLim19 As Double
-        Public ConLim2 As Double
-        Public ConLim20 As Double
-        Public ConLim203 As Double
-        Public ConLim219 As Double
-        Public ConLim3 As Double
-        Public ConLim5 As Double
-        Public ConLim6 As Double
-        Public ConLim9 As Double
+        Public ConLim0 As EquivalenceTests.ConLimType
+        Public ConLim1 As EquivalenceTests.ConLimType
+        Public ConLim103 As EquivalenceTests.ConLimType
+        Public ConLim119 As EquivalenceTests.ConLimType
+        Public ConLim120 As EquivalenceTests.ConLimType
+        Public ConLim19 As EquivalenceTests.ConLimType
+        Public ConLim2 As EquivalenceTests.ConLimType
+        Public ConLim20 As EquivalenceTests.ConLimType
+        Public ConLim203 As EquivalenceTests.ConLimType
+        Public ConLim219 As EquivalenceTests.ConLimType
+        Public ConLim3 As EquivalenceTests.ConLimType
+        Public ConLim5 As EquivalenceTests.ConLimType
+        Public ConLim6 As EquivalenceTests.ConLimType
+        Public ConLim9 As EquivalenceTests.ConLimType
         Public ConstantFormat As Double
-        Public CornerLabel As Double
+        Public CornerLabel As String
         Public CorrectionAdjust As Double
         Public CorrectionType As Double
         Public Count1 As Integer
@@ -244,13 +244,13 @@ Partial Module Statistics
         Public cw_Sample1Label As String
         Public cw_Sample2Label As String
         Public cw_T As Double
-        Public DecimalPointDec As Double
+        Public DecimalPointDec As Integer
         Public DesignRuler As PlotData.RulerType
         Public DeviationFormat As Double
         Public df As Double
         Public DfCorrected As Double
         Public DfError As Double
-        Public DifferenceInprops_Plot As Double
+        Public DifferenceInprops_Plot As Integer
         Public DiffFormat As String
         Public DiffInterval1 As StatTypes.P2ScoreType
         Public DiffInterval2 As StatTypes.P2ScoreType
@@ -264,7 +264,7 @@ Partial Module Statistics
         Public DiffMargin As Double
         Public DiffMarginLower As Double
         Public DiffMarginUpper As Double
-        Public DiffNCPV_Plot As Double
+        Public DiffNCPV_Plot As Integer
         Public DiffStat1 As Double
         Public DiffStat2 As Double
         Public DiffStat3 As Double
@@ -282,9 +282,9 @@ Partial Module Statistics
         Public EpiOption As Double
         Public ES As Double
         Public ESFmt As String
-        Public EstdifferenceNCPV_Plot As Double
+        Public EstdifferenceNCPV_Plot As Integer
         Public Estimate As EstimateType
-        Public EstStdErrNCPV_Plot As Double
+        Public EstStdErrNCPV_Plot As Integer
         Public ExactDiffMethod0 As Double
         Public ExactDiffMethod1 As Double
         Public ExactDiffMethod2 As Double
@@ -301,7 +301,7 @@ Partial Module Statistics
         Public Failures1 As Double
         Public Failures2 As Double
         Public figureSwitch As Double
-        Public FirstFooter As Double
+        Public FirstFooter As Integer
         Public FractionWith1 As Double
         Public FractionWith2 As Double
         Public FrequencyInterval As StatTypes.P2ScoreType
@@ -446,25 +446,25 @@ Partial Module Statistics
         Public HypothesizedValue As Double
         Public HypSign As Integer
         Public HypTestOption As Double
-        Public IndividualProps_Plot As Double
+        Public IndividualProps_Plot As Integer
         Public InputCorrelations As Double
         Public InputType As Double
         Public InputValues As InputValuesType
         Public LabelFormat As Double
         Public Labels As Integer
-        Public Labels_Subtitle_Grp As Double
-        Public Labels_Tab As Double
-        Public Labels_Var1_Title_Grp As Double
-        Public Labels_Var2_Title_Grp As Double
+        Public Labels_Subtitle_Grp As Integer
+        Public Labels_Tab As Integer
+        Public Labels_Var1_Title_Grp As Integer
+        Public Labels_Var2_Title_Grp As Integer
         Public LblBFactor As Integer
         Public LblNTwoCaption As Integer
         Public LblTwoSampleMin As Integer
         Public LevelFlag As Integer
         Public Limits As StatTypes.P2ScoreType
-        Public Line30 As Double
-        Public Line31 As Double
-        Public Line41b As Double
-        Public Line41c As Double
+        Public Line30 As String
+        Public Line31 As String
+        Public Line41b As String
+        Public Line41c As String
         Public LogLH As Double
         Public m_Chi_Sq As TestResultTypes.Hypo2Type
         Public m_Hypo2 As TestResultTypes.Hypo2Type
@@ -472,8 +472,8 @@ Partial Module Statistics
         Public MaFlag As Integer
         Public ManualSolve As Integer
         Public MarginCorrectionTableCell As String
-        Public MaxDiffNCPV_Plot As Double
-        Public MaxDiffprops_Plot As Double
+        Public MaxDiffNCPV_Plot As Integer
+        Public MaxDiffprops_Plot As Integer
         Public MaxNFlag As Integer
         Public MeanFormat As String
         Public Measure02 As Double
@@ -515,182 +515,182 @@ Partial Module Statistics
         Public OddsMinimum As Integer
         Public OddsTestFlag1 As Double
         Public OddsTestFlag2 As Double
-        Public Opt1 As Double
-        Public Opt10 As Double
-        Public Opt100 As Double
-        Public Opt101 As Double
-        Public Opt102 As Double
-        Public Opt103 As Double
-        Public Opt104 As Double
-        Public Opt105 As Double
-        Public Opt106 As Double
-        Public Opt107 As Double
-        Public Opt108 As Double
-        Public Opt109 As Double
-        Public Opt11 As Double
-        Public Opt110 As Double
-        Public Opt111 As Double
-        Public Opt112 As Double
-        Public Opt113 As Double
-        Public Opt114 As Double
-        Public Opt115 As Double
-        Public Opt116 As Double
-        Public Opt117 As Double
-        Public Opt118 As Double
-        Public Opt119 As Double
-        Public Opt12 As Double
-        Public Opt120 As Double
-        Public Opt121 As Double
-        Public Opt122 As Double
-        Public Opt123 As Double
-        Public Opt124 As Double
-        Public Opt125 As Double
-        Public Opt126 As Double
-        Public Opt127 As Double
-        Public Opt128 As Double
-        Public Opt129 As Double
-        Public Opt13 As Double
-        Public Opt130 As Double
-        Public Opt131 As Double
-        Public Opt132 As Double
-        Public Opt133 As Double
-        Public Opt134 As Double
-        Public Opt135 As Double
-        Public Opt136 As Double
-        Public Opt137 As Double
-        Public Opt138 As Double
-        Public Opt139 As Double
-        Public Opt14 As Double
-        Public Opt140 As Double
-        Public Opt141 As Double
-        Public Opt142 As Double
-        Public Opt143 As Double
-        Public Opt144 As Double
-        Public Opt145 As Double
-        Public Opt146 As Double
-        Public Opt147 As Double
-        Public Opt148 As Double
-        Public Opt149 As Double
-        Public Opt15 As Double
-        Public Opt150 As Double
-        Public Opt151 As Double
-        Public Opt152 As Double
-        Public Opt153 As Double
-        Public Opt154 As Double
-        Public Opt155 As Double
-        Public Opt156 As Double
-        Public Opt157 As Double
-        Public Opt158 As Double
-        Public Opt159 As Double
-        Public Opt16 As Double
-        Public Opt160 As Double
-        Public Opt161 As Double
-        Public Opt162 As Double
-        Public Opt163 As Double
-        Public Opt164 As Double
-        Public Opt165 As Double
-        Public Opt166 As Double
-        Public Opt17 As Double
-        Public Opt18 As Double
-        Public Opt19 As Double
-        Public Opt2 As Double
-        Public Opt20 As Double
-        Public Opt21 As Double
-        Public Opt22 As Double
-        Public Opt23 As Double
-        Public Opt24 As Double
-        Public Opt25 As Double
-        Public Opt26 As Double
-        Public Opt27 As Double
-        Public Opt28 As Double
-        Public Opt29 As Double
-        Public Opt3 As Double
-        Public Opt30 As Double
-        Public Opt31 As Double
-        Public Opt32 As Double
-        Public Opt33 As Double
-        Public Opt34 As Double
-        Public Opt35 As Double
-        Public Opt36 As Double
-        Public Opt37 As Double
-        Public Opt38 As Double
-        Public Opt39 As Double
-        Public Opt4 As Double
-        Public Opt40 As Double
-        Public Opt41 As Double
-        Public Opt42 As Double
-        Public Opt43 As Double
-        Public Opt44 As Double
-        Public Opt45 As Double
-        Public Opt46 As Double
-        Public Opt47 As Double
-        Public Opt48 As Double
-        Public Opt49 As Double
-        Public Opt5 As Double
-        Public Opt50 As Double
-        Public Opt51 As Double
-        Public Opt52 As Double
-        Public Opt53 As Double
-        Public Opt54 As Double
-        Public Opt55 As Double
-        Public Opt56 As Double
-        Public Opt57 As Double
-        Public Opt58 As Double
-        Public Opt59 As Double
-        Public Opt6 As Double
-        Public Opt60 As Double
-        Public Opt61 As Double
-        Public Opt62 As Double
-        Public Opt63 As Double
-        Public Opt64 As Double
-        Public Opt65 As Double
-        Public Opt66 As Double
-        Public Opt67 As Double
-        Public Opt68 As Double
-        Public Opt69 As Double
-        Public Opt7 As Double
-        Public Opt70 As Double
-        Public Opt71 As Double
-        Public Opt72 As Double
-        Public Opt73 As Double
-        Public Opt74 As Double
-        Public Opt75 As Double
-        Public Opt76 As Double
-        Public Opt77 As Double
-        Public Opt78 As Double
-        Public Opt79 As Double
-        Public Opt8 As Double
-        Public Opt80 As Double
-        Public Opt81 As Double
-        Public Opt82 As Double
-        Public Opt83 As Double
-        Public Opt84 As Double
-        Public Opt85 As Double
-        Public Opt86 As Double
-        Public Opt87 As Double
-        Public Opt88 As Double
-        Public Opt89 As Double
-        Public Opt9 As Double
-        Public Opt90 As Double
-        Public Opt91 As Double
-        Public Opt92 As Double
-        Public Opt93 As Double
-        Public Opt94 As Double
-        Public Opt95 As Double
-        Public Opt96 As Double
-        Public Opt97 As Double
-        Public Opt98 As Double
-        Public Opt99 As Double
+        Public Opt1 As Integer
+        Public Opt10 As Integer
+        Public Opt100 As Integer
+        Public Opt101 As Integer
+        Public Opt102 As Integer
+        Public Opt103 As Integer
+        Public Opt104 As Integer
+        Public Opt105 As Integer
+        Public Opt106 As Integer
+        Public Opt107 As Integer
+        Public Opt108 As Integer
+        Public Opt109 As Integer
+        Public Opt11 As Integer
+        Public Opt110 As Integer
+        Public Opt111 As Integer
+        Public Opt112 As Integer
+        Public Opt113 As Integer
+        Public Opt114 As Integer
+        Public Opt115 As Integer
+        Public Opt116 As Integer
+        Public Opt117 As Integer
+        Public Opt118 As Integer
+        Public Opt119 As Integer
+        Public Opt12 As Integer
+        Public Opt120 As Integer
+        Public Opt121 As Integer
+        Public Opt122 As Integer
+        Public Opt123 As Integer
+        Public Opt124 As Integer
+        Public Opt125 As Integer
+        Public Opt126 As Integer
+        Public Opt127 As Integer
+        Public Opt128 As Integer
+        Public Opt129 As Integer
+        Public Opt13 As Integer
+        Public Opt130 As Integer
+        Public Opt131 As Integer
+        Public Opt132 As Integer
+        Public Opt133 As Integer
+        Public Opt134 As Integer
+        Public Opt135 As Integer
+        Public Opt136 As Integer
+        Public Opt137 As Integer
+        Public Opt138 As Integer
+        Public Opt139 As Integer
+        Public Opt14 As Integer
+        Public Opt140 As Integer
+        Public Opt141 As Integer
+        Public Opt142 As Integer
+        Public Opt143 As Integer
+        Public Opt144 As Integer
+        Public Opt145 As Integer
+        Public Opt146 As Integer
+        Public Opt147 As Integer
+        Public Opt148 As Integer
+        Public Opt149 As Integer
+        Public Opt15 As Integer
+        Public Opt150 As Integer
+        Public Opt151 As Integer
+        Public Opt152 As Integer
+        Public Opt153 As Integer
+        Public Opt154 As Integer
+        Public Opt155 As Integer
+        Public Opt156 As Integer
+        Public Opt157 As Integer
+        Public Opt158 As Integer
+        Public Opt159 As Integer
+        Public Opt16 As Integer
+        Public Opt160 As Integer
+        Public Opt161 As Integer
+        Public Opt162 As Integer
+        Public Opt163 As Integer
+        Public Opt164 As Integer
+        Public Opt165 As Integer
+        Public Opt166 As Integer
+        Public Opt17 As Integer
+        Public Opt18 As Integer
+        Public Opt19 As Integer
+        Public Opt2 As Integer
+        Public Opt20 As Integer
+        Public Opt21 As Integer
+        Public Opt22 As Integer
+        Public Opt23 As Integer
+        Public Opt24 As Integer
+        Public Opt25 As Integer
+        Public Opt26 As Integer
+        Public Opt27 As Integer
+        Public Opt28 As Integer
+        Public Opt29 As Integer
+        Public Opt3 As Integer
+        Public Opt30 As Integer
+        Public Opt31 As Integer
+        Public Opt32 As Integer
+        Public Opt33 As Integer
+        Public Opt34 As Integer
+        Public Opt35 As Integer
+        Public Opt36 As Integer
+        Public Opt37 As Integer
+        Public Opt38 As Integer
+        Public Opt39 As Integer
+        Public Opt4 As Integer
+        Public Opt40 As Integer
+        Public Opt41 As Integer
+        Public Opt42 As Integer
+        Public Opt43 As Integer
+        Public Opt44 As Integer
+        Public Opt45 As Integer
+        Public Opt46 As Integer
+        Public Opt47 As Integer
+        Public Opt48 As Integer
+        Public Opt49 As Integer
+        Public Opt5 As Integer
+        Public Opt50 As Integer
+        Public Opt51 As Integer
+        Public Opt52 As Integer
+        Public Opt53 As Integer
+        Public Opt54 As Integer
+        Public Opt55 As Integer
+        Public Opt56 As Integer
+        Public Opt57 As Integer
+        Public Opt58 As Integer
+        Public Opt59 As Integer
+        Public Opt6 As Integer
+        Public Opt60 As Integer
+        Public Opt61 As Integer
+        Public Opt62 As Integer
+        Public Opt63 As Integer
+        Public Opt64 As Integer
+        Public Opt65 As Integer
+        Public Opt66 As Integer
+        Public Opt67 As Integer
+        Public Opt68 As Integer
+        Public Opt69 As Integer
+        Public Opt7 As Integer
+        Public Opt70 As Integer
+        Public Opt71 As Integer
+        Public Opt72 As Integer
+        Public Opt73 As Integer
+        Public Opt74 As Integer
+        Public Opt75 As Integer
+        Public Opt76 As Integer
+        Public Opt77 As Integer
+        Public Opt78 As Integer
+        Public Opt79 As Integer
+        Public Opt8 As Integer
+        Public Opt80 As Integer
+        Public Opt81 As Integer
+        Public Opt82 As Integer
+        Public Opt83 As Integer
+        Public Opt84 As Integer
+        Public Opt85 As Integer
+        Public Opt86 As Integer
+        Public Opt87 As Integer
+        Public Opt88 As Integer
+        Public Opt89 As Integer
+        Public Opt9 As Integer
+        Public Opt90 As Integer
+        Public Opt91 As Integer
+        Public Opt92 As Integer
+        Public Opt93 As Integer
+        Public Opt94 As Integer
+        Public Opt95 As Integer
+        Public Opt96 As Integer
+        Public Opt97 As Integer
+        Public Opt98 As Integer
+        Public Opt99 As Integer
         Public Options As OptionsType
         Public P0Message As String
         Public p1 As Double
         Public p2 As Double
         Public pagestart As Double
-        Public PaperSizeDesc As Double
+        Public PaperSizeDesc As Integer
         Public ParametricCI As Double
-        Public Pareto_Plot As Double
+        Public Pareto_Plot As Integer
         Public PartialVariables As Double
-        Public PasteResults As Double
+        Public PasteResults As Integer
         Public pBinom1 As Integer
         Public pBinom1P As Integer
         Public pBinom2tail As Integer
@@ -731,7 +731,7 @@ Partial Module Statistics
         Public pG1Rel As Integer
         Public phie As Double
         Public PhieProb As Double
-        Public Pie_Plot As Double
+        Public Pie_Plot As Integer
         Public pMann1 As Integer
         Public pMann10 As Integer
         Public pMann25 As Integer
@@ -757,7 +757,7 @@ Partial Module Statistics
         Public PooledP As Double
         Public pPValue As Integer
         Public PR00 As Double
-        Public PresentPValue As Double
+        Public PresentPValue As Integer
         Public PrimaryLimits As StatTypes.P2ScoreType
         Public Prob_G2 As Double
         Public ProbabilityFormat As String
@@ -765,172 +765,172 @@ Partial Module Statistics
         Public ProbabilityG2Lower As Double
         Public ProbabilityG2Upper As Double
         Public ProbFormat As String
-        Public Proc001 As Double
-        Public Proc002 As Double
-        Public Proc003 As Double
-        Public Proc004 As Double
-        Public Proc005 As Double
-        Public Proc006 As Double
-        Public Proc007 As Double
-        Public Proc008 As Double
-        Public Proc009 As Double
-        Public Proc010 As Double
-        Public Proc011 As Double
-        Public Proc012 As Double
-        Public Proc013 As Double
-        Public Proc014 As Double
-        Public Proc015 As Double
-        Public Proc016 As Double
-        Public Proc017 As Double
-        Public Proc018 As Double
-        Public Proc019 As Double
-        Public Proc020 As Double
-        Public Proc021 As Double
-        Public Proc022 As Double
-        Public Proc023 As Double
-        Public Proc024 As Double
-        Public Proc025 As Double
-        Public Proc026 As Double
-        Public Proc027 As Double
-        Public Proc028 As Double
-        Public Proc029 As Double
-        Public Proc030 As Double
-        Public Proc031 As Double
-        Public Proc032 As Double
-        Public Proc033 As Double
-        Public Proc034 As Double
-        Public Proc035 As Double
-        Public Proc036 As Double
-        Public Proc037 As Double
-        Public Proc038 As Double
-        Public Proc039 As Double
-        Public Proc040 As Double
-        Public Proc041 As Double
-        Public Proc042 As Double
-        Public Proc043 As Double
-        Public Proc044 As Double
-        Public Proc045 As Double
-        Public Proc046 As Double
-        Public Proc047 As Double
-        Public Proc048 As Double
-        Public Proc049 As Double
-        Public Proc050 As Double
-        Public Proc051 As Double
-        Public Proc052 As Double
-        Public Proc053 As Double
-        Public Proc054 As Double
-        Public Proc055 As Double
-        Public Proc056 As Double
-        Public Proc057 As Double
-        Public Proc058 As Double
-        Public Proc059 As Double
-        Public Proc060 As Double
-        Public Proc061 As Double
-        Public Proc062 As Double
-        Public Proc063 As Double
-        Public Proc064 As Double
-        Public Proc065 As Double
-        Public Proc066 As Double
-        Public Proc067 As Double
-        Public Proc068 As Double
-        Public Proc069 As Double
-        Public Proc070 As Double
-        Public Proc071 As Double
-        Public Proc072 As Double
-        Public Proc073 As Double
-        Public Proc074 As Double
-        Public Proc075 As Double
-        Public Proc076 As Double
-        Public Proc077 As Double
-        Public Proc078 As Double
-        Public Proc079 As Double
-        Public Proc080 As Double
-        Public Proc081 As Double
-        Public Proc082 As Double
-        Public Proc083 As Double
-        Public Proc084 As Double
-        Public Proc085 As Double
-        Public Proc086 As Double
-        Public Proc087 As Double
-        Public Proc088 As Double
-        Public Proc089 As Double
-        Public Proc090 As Double
-        Public Proc091 As Double
-        Public Proc092 As Double
-        Public Proc093 As Double
-        Public Proc094 As Double
-        Public Proc095 As Double
-        Public Proc096 As Double
-        Public Proc097 As Double
-        Public Proc098 As Double
-        Public Proc099 As Double
-        Public Proc100 As Double
-        Public Proc101 As Double
-        Public Proc102 As Double
-        Public Proc103 As Double
-        Public Proc104 As Double
-        Public Proc105 As Double
-        Public Proc106 As Double
-        Public Proc107 As Double
-        Public Proc108 As Double
-        Public Proc109 As Double
-        Public Proc110 As Double
-        Public Proc111 As Double
-        Public Proc112 As Double
-        Public Proc113 As Double
-        Public Proc114 As Double
-        Public Proc115 As Double
-        Public Proc116 As Double
-        Public Proc117 As Double
-        Public Proc118 As Double
-        Public Proc119 As Double
-        Public Proc120 As Double
-        Public Proc121 As Double
-        Public Proc122 As Double
-        Public Proc123 As Double
-        Public Proc124 As Double
-        Public Proc125 As Double
-        Public Proc126 As Double
-        Public Proc127 As Double
-        Public Proc128 As Double
-        Public Proc129 As Double
-        Public Proc130 As Double
-        Public Proc131 As Double
-        Public Proc132 As Double
-        Public Proc133 As Double
-        Public Proc134 As Double
-        Public Proc135 As Double
-        Public Proc136 As Double
-        Public Proc137 As Double
-        Public Proc138 As Double
-        Public Proc139 As Double
-        Public Proc140 As Double
-        Public Proc141 As Double
-        Public Proc142 As Double
-        Public Proc143 As Double
-        Public Proc144 As Double
-        Public Proc145 As Double
-        Public Proc146 As Double
-        Public Proc147 As Double
-        Public Proc148 As Double
-        Public Proc149 As Double
-        Public Proc150 As Double
-        Public Proc151 As Double
-        Public Proc152 As Double
-        Public Proc153 As Double
-        Public Proc154 As Double
-        Public Proc155 As Double
-        Public Proc156 As Double
-        Public Proc157 As Double
-        Public Proc158 As Double
-        Public Proc159 As Double
-        Public Proc160 As Double
-        Public Proc161 As Double
-        Public Proc162 As Double
-        Public Proc163 As Double
-        Public Proc164 As Double
-        Public Proc165 As Double
-        Public Proc166 As Double
+        Public Proc001 As Integer
+        Public Proc002 As Integer
+        Public Proc003 As Integer
+        Public Proc004 As Integer
+        Public Proc005 As Integer
+        Public Proc006 As Integer
+        Public Proc007 As Integer
+        Public Proc008 As Integer
+        Public Proc009 As Integer
+        Public Proc010 As Integer
+        Public Proc011 As Integer
+        Public Proc012 As Integer
+        Public Proc013 As Integer
+        Public Proc014 As Integer
+        Public Proc015 As Integer
+        Public Proc016 As Integer
+        Public Proc017 As Integer
+        Public Proc018 As Integer
+        Public Proc019 As Integer
+        Public Proc020 As Integer
+        Public Proc021 As Integer
+        Public Proc022 As Integer
+        Public Proc023 As Integer
+        Public Proc024 As Integer
+        Public Proc025 As Integer
+        Public Proc026 As Integer
+        Public Proc027 As Integer
+        Public Proc028 As Integer
+        Public Proc029 As Integer
+        Public Proc030 As Integer
+        Public Proc031 As Integer
+        Public Proc032 As Integer
+        Public Proc033 As Integer
+        Public Proc034 As Integer
+        Public Proc035 As Integer
+        Public Proc036 As Integer
+        Public Proc037 As Integer
+        Public Proc038 As Integer
+        Public Proc039 As Integer
+        Public Proc040 As Integer
+        Public Proc041 As Integer
+        Public Proc042 As Integer
+        Public Proc043 As Integer
+        Public Proc044 As Integer
+        Public Proc045 As Integer
+        Public Proc046 As Integer
+        Public Proc047 As Integer
+        Public Proc048 As Integer
+        Public Proc049 As Integer
+        Public Proc050 As Integer
+        Public Proc051 As Integer
+        Public Proc052 As Integer
+        Public Proc053 As Integer
+        Public Proc054 As Integer
+        Public Proc055 As Integer
+        Public Proc056 As Integer
+        Public Proc057 As Integer
+        Public Proc058 As Integer
+        Public Proc059 As Integer
+        Public Proc060 As Integer
+        Public Proc061 As Integer
+        Public Proc062 As Integer
+        Public Proc063 As Integer
+        Public Proc064 As Integer
+        Public Proc065 As Integer
+        Public Proc066 As Integer
+        Public Proc067 As Integer
+        Public Proc068 As Integer
+        Public Proc069 As Integer
+        Public Proc070 As Integer
+        Public Proc071 As Integer
+        Public Proc072 As Integer
+        Public Proc073 As Integer
+        Public Proc074 As Integer
+        Public Proc075 As Integer
+        Public Proc076 As Integer
+        Public Proc077 As Integer
+        Public Proc078 As Integer
+        Public Proc079 As Integer
+        Public Proc080 As Integer
+        Public Proc081 As Integer
+        Public Proc082 As Integer
+        Public Proc083 As Integer
+        Public Proc084 As Integer
+        Public Proc085 As Integer
+        Public Proc086 As Integer
+        Public Proc087 As Integer
+        Public Proc088 As Integer
+        Public Proc089 As Integer
+        Public Proc090 As Integer
+        Public Proc091 As Integer
+        Public Proc092 As Integer
+        Public Proc093 As Integer
+        Public Proc094 As Integer
+        Public Proc095 As Integer
+        Public Proc096 As Integer
+        Public Proc097 As Integer
+        Public Proc098 As Integer
+        Public Proc099 As Integer
+        Public Proc100 As Integer
+        Public Proc101 As Integer
+        Public Proc102 As Integer
+        Public Proc103 As Integer
+        Public Proc104 As Integer
+        Public Proc105 As Integer
+        Public Proc106 As Integer
+        Public Proc107 As Integer
+        Public Proc108 As Integer
+        Public Proc109 As Integer
+        Public Proc110 As Integer
+        Public Proc111 As Integer
+        Public Proc112 As Integer
+        Public Proc113 As Integer
+        Public Proc114 As Integer
+        Public Proc115 As Integer
+        Public Proc116 As Integer
+        Public Proc117 As Integer
+        Public Proc118 As Integer
+        Public Proc119 As Integer
+        Public Proc120 As Integer
+        Public Proc121 As Integer
+        Public Proc122 As Integer
+        Public Proc123 As Integer
+        Public Proc124 As Integer
+        Public Proc125 As Integer
+        Public Proc126 As Integer
+        Public Proc127 As Integer
+        Public Proc128 As Integer
+        Public Proc129 As Integer
+        Public Proc130 As Integer
+        Public Proc131 As Integer
+        Public Proc132 As Integer
+        Public Proc133 As Integer
+        Public Proc134 As Integer
+        Public Proc135 As Integer
+        Public Proc136 As Integer
+        Public Proc137 As Integer
+        Public Proc138 As Integer
+        Public Proc139 As Integer
+        Public Proc140 As Integer
+        Public Proc141 As Integer
+        Public Proc142 As Integer
+        Public Proc143 As Integer
+        Public Proc144 As Integer
+        Public Proc145 As Integer
+        Public Proc146 As Integer
+        Public Proc147 As Integer
+        Public Proc148 As Integer
+        Public Proc149 As Integer
+        Public Proc150 As Integer
+        Public Proc151 As Integer
+        Public Proc152 As Integer
+        Public Proc153 As Integer
+        Public Proc154 As Integer
+        Public Proc155 As Integer
+        Public Proc156 As Integer
+        Public Proc157 As Integer
+        Public Proc158 As Integer
+        Public Proc159 As Integer
+        Public Proc160 As Integer
+        Public Proc161 As Integer
+        Public Proc162 As Integer
+        Public Proc163 As Integer
+        Public Proc164 As Integer
+        Public Proc165 As Integer
+        Public Proc166 As Integer
         Public Proportion1 As Double
         Public Proportion2 As Double
         Public ProportionFormat As String
@@ -961,23 +961,23 @@ Partial Module Statistics
         Public RENLEVOStartBoot001 As Double
         Public RENLEVOStartBoot002 As Double
         Public ReportFormat As Double
-        Public ReportLanguageDec As Double
-        Public ReportOptions As Double
+        Public ReportLanguageDec As Integer
+        Public ReportOptions As Integer
         Public ReportProportions As Double
-        Public ReportStyle As Double
+        Public ReportStyle As Integer
         Public ResponseFlag As Integer
         Public ResponseLabel As Double
-        Public ResultsReport As Double
+        Public ResultsReport As Integer
         Public RFlag As Integer
         Public Row1Proportion As Double
         Public Row1Total As Double
         Public Row2Total As Double
         Public RowHead1 As String
         Public RowHead2 As String
-        Public RowLabel1 As Double
-        Public RowLabel2 As Double
+        Public RowLabel1 As String
+        Public RowLabel2 As String
         Public RowNumRes As Integer
-        Public RowVariable As Double
+        Public RowVariable As String
         Public Ruler As PlotData.RulerType
         Public SampleCol As Integer
         Public SampleOneSame As Double
@@ -989,7 +989,7 @@ Partial Module Statistics
         Public Scores As ScoreData
         Public SecondaryLimits As StatTypes.P2ScoreType
         Public SecondaryMaxNFlag As Integer
-        Public SecondFooter As Double
+        Public SecondFooter As Integer
         Public SeriesFlag As Integer
         Public Settings As SettingsType
         Public SEValue As Double
@@ -1001,20 +1001,20 @@ Partial Module Statistics
         Public ShowGroup4 As Double
         Public ShowGroupReports As Double
         Public ShowLimits As Integer
-        Public ShowLogOdds As Double
-        Public ShowNullTests As Double
-        Public ShowOdds As Double
+        Public ShowLogOdds As Integer
+        Public ShowNullTests As Integer
+        Public ShowOdds As Integer
         Public ShowOddsLimits As Double
-        Public ShowOddsRatio As Double
+        Public ShowOddsRatio As Integer
         Public ShowPercents As Double
-        Public ShowRiskRatio As Double
+        Public ShowRiskRatio As Integer
         Public ShowSummary As Double
-        Public ShowTests As Double
+        Public ShowTests As Integer
         Public SideRowVariables As Double
         Public SoDec As String
         Public SoFW As String
-        Public SpecialNotes_Tab As Double
-        Public Stackedbargraph_Plot As Double
+        Public SpecialNotes_Tab As Integer
+        Public Stackedbargraph_Plot As Integer
         Public StartProb As Integer
         Public StartRow As Integer
         Public Stat10 As Double
@@ -1040,17 +1040,17 @@ Partial Module Statistics
         Public Stat9 As Double
         Public StatFormat As String
         Public StatisticFormat As String
-        Public StdErrOfDiff_Plot As Double
+        Public StdErrOfDiff_Plot As Integer
         Public SubjectFlag As Integer
-        Public SubTitle As Double
+        Public SubTitle As Integer
         Public Successes1 As Double
         Public Successes2 As Double
         Public SumFD As Double
         Public SumFW As Double
-        Public Summ_Interpretation As Double
-        Public Summ_Label As Double
-        Public Summ_Pvalue As Double
-        Public Summ_Test As Double
+        Public Summ_Interpretation As Integer
+        Public Summ_Label As Integer
+        Public Summ_Pvalue As Integer
+        Public Summ_Test As Integer
         Public Summary As SummaryType
         Public SummaryColumn As Integer
         Public SummaryStatistic As Integer
@@ -1062,16 +1062,16 @@ Partial Module Statistics
         Public TableFlag As Integer
         Public TailsList As Integer
         Public TerminateFlag As Integer
-        Public Test_Assumptions As Double
-        Public Test_Instructions As Double
-        Public Test_Pvalue As Double
-        Public Test_Results As Double
+        Public Test_Assumptions As Integer
+        Public Test_Instructions As Integer
+        Public Test_Pvalue As Integer
+        Public Test_Results As Integer
         Public TestCI As EquivalenceTests.ConLimType
         Public TestLower As Integer
         Public TestTwoSided As Integer
         Public TestUpper As Integer
         Public Threshold As Double
-        Public Title As Double
+        Public Title As Integer
         Public tn As Double
         Public TopRowVariables As Double
         Public Total As Double
@@ -1109,13 +1109,13 @@ Partial Module Statistics
         Public TxtTwoSampleMin As Integer
         Public UnitLabel As String
         Public UseAsymptotic As Double
-        Public UseDifference As Double
+        Public UseDifference As Integer
         Public UseEquivalence As Double
-        Public UseExact As Double
+        Public UseExact As Integer
         Public UseInequality As Double
-        Public UseLikelihood As Double
+        Public UseLikelihood As Integer
         Public UseOddsRatio As Double
-        Public UseRatio As Double
+        Public UseRatio As Integer
         Public ValueFormat As String
         Public Variable As PlotData.VariableInfo
         Public VariableCol As Integer
@@ -1126,12 +1126,12 @@ Partial Module Statistics
         Public X1Input As Integer
         Public X2 As Double
         Public X2Input As Integer
-        Public XVar As Double
+        Public XVar As String
         Public Y1 As Double
         Public Y1Input As Integer
         Public Y2 As Double
         Public Y2Input As Integer
-        Public YVar As Double
+        Public YVar As String
         Public ZAlpha As Double
         Public ZeroAdd As Double
         Public ZeroAdjust As Double
