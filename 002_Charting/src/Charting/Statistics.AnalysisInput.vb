@@ -9,7 +9,7 @@ Partial Module Statistics
         Public A2 As Double
         Public Alpha As Double
         Public Alpha_one_sided As Double
-        Public AlphaText As Double
+        Public AlphaText As String
         Public AlphaValue As Double
         Public AlternativeType As Double
         Public AnovaFlag As Integer
@@ -30,8 +30,8 @@ Partial Module Statistics
         Public Calculated As Double
         Public Caption As String
         Public CauseFlag As Integer
-        Public CauseName As Double
-        Public CauseTitle As Double
+        Public CauseName As String
+        Public CauseTitle As String
         Public cb_P1 As StatTypes.P2ScoreType
         Public cb_P1_p2aSt As StatTypes.P2ScoreType
         Public cb_P2 As StatTypes.P2ScoreType
@@ -54,7 +54,7 @@ Partial Module Statistics
         Public ChangeLabelMin As Integer
         Public ChangeMaximum As Integer
         Public ChangeMinimum As Integer
-        Public ChannelName As Double
+        Public ChannelName As String
         Public ChartFlag As Integer
         Public ChkCI As Integer
         Public ChkDiffTest As Integer
@@ -194,7 +194,7 @@ Partial Module Statistics
         Public ConLim5 As EquivalenceTests.ConLimType
         Public ConLim6 As EquivalenceTests.ConLimType
         Public ConLim9 As EquivalenceTests.ConLimType
-        Public ConstantFormat As Double
+        Public ConstantFormat As String
         Public CornerLabel As String
         Public CorrectionAdjust As Double
         Public CorrectionType As Double
@@ -202,7 +202,7 @@ Partial Module Statistics
         Public Count2 As Integer
         Public CountFormat As String
         Public Counts As CountsType
-        Public CovarianceFormat As Double
+        Public CovarianceFormat As String
         Public CreateOutput As Integer
         Public CurrentLine As Integer
         Public CurrentRowError As Integer
@@ -246,7 +246,7 @@ Partial Module Statistics
         Public cw_T As Double
         Public DecimalPointDec As Integer
         Public DesignRuler As PlotData.RulerType
-        Public DeviationFormat As Double
+        Public DeviationFormat As String
         Public df As Double
         Public DfCorrected As Double
         Public DfError As Double
@@ -275,8 +275,8 @@ Partial Module Statistics
         Public dpi1 As Double
         Public dpi2 As Double
         Public EffectFlag As Integer
-        Public EffectName As Double
-        Public EffectTitle As Double
+        Public EffectName As String
+        Public EffectTitle As String
         Public EFlag As Integer
         Public EntireCorrelations As Double
         Public EpiOption As Double
@@ -297,7 +297,7 @@ Partial Module Statistics
         Public f1 As Double
         Public f2 As Double
         Public FactorFlag As Integer
-        Public FactorLabel As Double
+        Public FactorLabel As String
         Public Failures1 As Double
         Public Failures2 As Double
         Public figureSwitch As Double
@@ -450,7 +450,7 @@ Partial Module Statistics
         Public InputCorrelations As Double
         Public InputType As Double
         Public InputValues As InputValuesType
-        Public LabelFormat As Double
+        Public LabelFormat As String
         Public Labels As Integer
         Public Labels_Subtitle_Grp As Integer
         Public Labels_Tab As Integer
@@ -966,7 +966,7 @@ Partial Module Statistics
         Public ReportProportions As Double
         Public ReportStyle As Integer
         Public ResponseFlag As Integer
-        Public ResponseLabel As Double
+        Public ResponseLabel As String
         Public ResultsReport As Integer
         Public RFlag As Integer
         Public Row1Proportion As Double
@@ -1119,7 +1119,7 @@ Partial Module Statistics
         Public ValueFormat As String
         Public Variable As PlotData.VariableInfo
         Public VariableCol As Integer
-        Public VarianceFormat As Double
+        Public VarianceFormat As String
         Public VcFlag As Integer
         Public Weights As Integer
         Public X1 As Double
