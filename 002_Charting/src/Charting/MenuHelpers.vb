@@ -1,13 +1,9 @@
 Namespace Charting
-
-''' <summary>
-''' The kinds of menu items whose Click handlers the data window attaches (GridForm's
-''' AttachContextHandlers picks the handler by kind).
-''' </summary>
+''' <summary>What the data window's menus are: which handler a menu item's click goes to.</summary>
 Module MenuHelpers
 
     Enum MenuKind
-        File
+        File = 0
         Edit
         Format
         Row
