@@ -137,6 +137,13 @@ Module ReportSettings
         Public ScaleForDpi As Boolean
         Public ShiftTextDown As Boolean
         Public UseDpiScaling As Boolean
+
+        ''' <summary>96 over the screen's DPI: what a length measured in this screen's pixels is at 96 DPI.</summary>
+        Public ReadOnly Property ScaleFactor As Double
+            Get
+                Return 1 / DpiScaler.DpiFactor
+            End Get
+        End Property
     End Class
 
     ''' <summary>One procedure of the program: its names, help pages, state and panel.</summary>
