@@ -467,7 +467,7 @@ Partial Module ChartStructures
             Dim Key As String
             Dim I As Integer
 
-            Value = FormHelper.ReadSetting(FormHelper.ConfigSection.Default2, ResourceStrings.GetString(533709), _
+            Value = DpiScaler.ReadSetting(DpiScaler.ConfigScope.Default2, ResourceStrings.GetString(533709), _
                 ResourceStrings.GetString(513502), ResourceStrings.GetString(5584), 500)
             ' Value is converted before the fallback test, so the conversion runs on both
             ' branches.

@@ -185,10 +185,10 @@ Partial Module ChartStructures
 			Dim symbolUnits As String
 			Dim k As Integer
 
-			Dim sType As FormHelper.ConfigSection = FormHelper.ConfigSection.Default2
+			Dim sType As DpiScaler.ConfigScope = DpiScaler.ConfigScope.Default2
 			' The last string passed in is returned when no count is stored, and the Select below
 			' compares the raw text against that same string to detect a missing entry.
-			tempSymbolCount = FormHelper.ReadGlobal(sType, ResourceStrings.GetString(533763), ResourceStrings.GetString(513502), ResourceStrings.GetString(5584), 500)
+			tempSymbolCount = DpiScaler.ReadSetting(sType, ResourceStrings.GetString(533763), ResourceStrings.GetString(513502), ResourceStrings.GetString(5584), 500)
 			tempRecordCount = CInt(tempSymbolCount)
 			Select Case tempSymbolCount
 				Case ResourceStrings.GetString(5584)
@@ -229,10 +229,10 @@ Partial Module ChartStructures
 			Dim symbolUnits As String
 			Dim k As Integer
 
-			Dim sType As FormHelper.ConfigSection = FormHelper.ConfigSection.Default2
+			Dim sType As DpiScaler.ConfigScope = DpiScaler.ConfigScope.Default2
 			' This reads a different key from LoadShapes, so colours and shapes keep separate
 			' stored counts and symbol lists.
-			tempSymbolCount = FormHelper.ReadGlobal(sType, ResourceStrings.GetString(533734), ResourceStrings.GetString(513502), ResourceStrings.GetString(5584), 500)
+			tempSymbolCount = DpiScaler.ReadSetting(sType, ResourceStrings.GetString(533734), ResourceStrings.GetString(513502), ResourceStrings.GetString(5584), 500)
 			tempRecordCount = CInt(tempSymbolCount)
 			Select Case tempSymbolCount
 				Case ResourceStrings.GetString(5584)

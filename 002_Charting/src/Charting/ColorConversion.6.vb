@@ -185,7 +185,7 @@ Partial Module ColorConversion
                 ' Keys are numbered by position among cells of the same Kind, not by cell index.
                 ' Reordering cells therefore changes which slot each saved key maps to.
                 key = (ResourceStrings.GetString(262569) + Trim(CStr(entryCount)))
-                FormHelper.WriteSetting(FormHelper.ConfigSection.Default2, ResourceStrings.GetString(127941), key, Trim(CStr(Tolerances.PaletteSlots(index))), True)
+                DpiScaler.WriteSetting(DpiScaler.ConfigScope.Default2, ResourceStrings.GetString(127941), key, Trim(CStr(Tolerances.PaletteSlots(index))), True)
             End If
         Next
         entryCount = 0
@@ -193,7 +193,7 @@ Partial Module ColorConversion
             If (Tolerances.Cells.Items(index).Kind = 1) Then
                 entryCount = (entryCount + 1)
                 key = (ResourceStrings.GetString(63822) + Trim(CStr(entryCount)))
-                FormHelper.WriteSetting(FormHelper.ConfigSection.Default2, ResourceStrings.GetString(127941), key, Trim(CStr(Tolerances.PaletteSlots(index))), True)
+                DpiScaler.WriteSetting(DpiScaler.ConfigScope.Default2, ResourceStrings.GetString(127941), key, Trim(CStr(Tolerances.PaletteSlots(index))), True)
             End If
         Next
     End Sub

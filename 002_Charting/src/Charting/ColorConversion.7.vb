@@ -189,7 +189,7 @@ Partial Module ColorConversion
 
         valueText = valueText & item.Mode
 
-        FormHelper.WriteSetting(FormHelper.ConfigSection.Default2, ResourceStrings.GetString(127941), keyName, valueText, True)
+        DpiScaler.WriteSetting(DpiScaler.ConfigScope.Default2, ResourceStrings.GetString(127941), keyName, valueText, True)
         valueText = ""
         keyName = valueText
 
@@ -295,13 +295,13 @@ Partial Module ColorConversion
                     keyName = ResourceStrings.GetString(262569) & Trim(plotNo)
                     ' Palette values are written directly as trimmed text, with no per-entry save
                     ' helper.
-                    FormHelper.WriteSetting(FormHelper.ConfigSection.Default2, ResourceStrings.GetString(532925), keyName, Trim(Tolerances.ColorPalettes.Plots(plotNo)), True)
+                    DpiScaler.WriteSetting(DpiScaler.ConfigScope.Default2, ResourceStrings.GetString(532925), keyName, Trim(Tolerances.ColorPalettes.Plots(plotNo)), True)
                 Next plotNo
 
             Case 2
                 For stepNo = 1 To Tolerances.ColorPalettes.StepCount
                     keyName = ResourceStrings.GetString(532636) & Trim(stepNo)
-                    FormHelper.WriteSetting(FormHelper.ConfigSection.Default2, ResourceStrings.GetString(532925), keyName, Trim(Tolerances.ColorPalettes.Steps(stepNo)), True)
+                    DpiScaler.WriteSetting(DpiScaler.ConfigScope.Default2, ResourceStrings.GetString(532925), keyName, Trim(Tolerances.ColorPalettes.Steps(stepNo)), True)
                 Next stepNo
 
         End Select

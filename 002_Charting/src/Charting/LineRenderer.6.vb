@@ -137,7 +137,7 @@ Partial Module LineRenderer
 		'Initialize symbol form
         Dim SymbolFrm As SymbolFrm = My.Forms.SymbolFrm
 		SymbolFrm.Height = 750
-        FormHelper.CenterFormInDisplay(My.Forms.SymbolFrm, True)
+        DpiScaler.ScaleForm(My.Forms.SymbolFrm, True)
 		SymbolFrm.Text = vTitle 'Assign text to form caption
 		'Initialize Change All Structure
 		If Tolerances.SymbolChangeAll.Initialized = False Then
@@ -175,7 +175,7 @@ Partial Module LineRenderer
         'Initialize symbol form
         Dim SymbolFrm As Symbol3DFrm = My.Forms.Symbol3DFrm
         SymbolFrm.Height = 750
-        FormHelper.CenterFormInDisplay(My.Forms.Symbol3DFrm, True)
+        DpiScaler.ScaleForm(My.Forms.Symbol3DFrm, True)
         SymbolFrm.Text = vTitle 'Assign text to form caption
         'Initialize Change All Structure
         If Tolerances.Symbol3DChangeAll.Initialized = False Then
@@ -289,7 +289,7 @@ Partial Module LineRenderer
         Dim SymbolFrm As SymbolFrm = My.Forms.SymbolFrm
         SymbolFrm.Height = 600
         SymbolFrm.Width = 450
-        FormHelper.CenterFormInDisplay(My.Forms.SymbolFrm, True)
+        DpiScaler.ScaleForm(My.Forms.SymbolFrm, True)
         SymbolFrm.Text = vTitle 'Assign text to form caption
         SymbolFrm._groupName = vHelpUsage
         ' Only the active group (Grp) is edited, so Grp must lie within 0 to NumGroups.

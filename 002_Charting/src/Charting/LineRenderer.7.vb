@@ -13,7 +13,7 @@ Partial Module LineRenderer
         symbolForm.Height = 600
         symbolForm.Width = 450
         ' My.Forms.Symbol3DFrm is the same default instance held in symbolForm.
-        FormHelper.PrepareDialog(My.Forms.Symbol3DFrm, True)
+        DpiScaler.ScaleForm(My.Forms.Symbol3DFrm, True)
         symbolForm.Text = title
         symbolForm._groupName = groupName
         ' The form edits its own copy of the current group, so the caller's groups stay unchanged
@@ -49,7 +49,7 @@ Partial Module LineRenderer
         Dim symbolForm As BRAVATRO.Symbol3DFrm = My.Forms.Symbol3DFrm
         symbolForm.Height = 600
         symbolForm.Width = 450
-        FormHelper.PrepareDialog(My.Forms.Symbol3DFrm, True)
+        DpiScaler.ScaleForm(My.Forms.Symbol3DFrm, True)
         symbolForm.Text = title
         symbolForm._symbolSettings = symbolGroups.Group(symbolGroups.Grp).Clone
         symbolForm._formType = formType
