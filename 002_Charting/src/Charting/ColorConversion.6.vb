@@ -200,17 +200,17 @@ Partial Module ColorConversion
 
     Public Sub UpdateChannelValue(ByRef state As PlotData.ColorPanelState, ByRef channel As Short, ByRef inputValue As Single, ByRef panel As BRAVATRO.PanelFrm)
         Dim channelValue As Double
-        ScaleChannelValue(state.ColorTypes(state.CurrentIndex).ColorCount, channel, inputValue, channelValue, panel)
-        state.ColorTypes(state.CurrentIndex).Colors(state.ColorTypes(state.CurrentIndex).ColorCount).Values(channel) = CInt(channelValue)
-        ConvertColorSpace(state.ColorTypes(state.CurrentIndex).ColorCount, -1, state.ColorTypes(state.CurrentIndex))
-        ' Updating is 1 only while the control value is written.
-        state.Updating = 1
-        CallByName(CObj(panel.Controls(ResourceStrings.GetString(532561)))(channel), ResourceStrings.GetString(45174), CallType.Let, CStr(state.ColorTypes(state.CurrentIndex).Colors(state.ColorTypes(state.CurrentIndex).ColorCount).Values(channel)))
-        state.Updating = 0
+        ScaleChannelValue(state.RegionColors(state.iColorRegion).ColorCount, channel, inputValue, channelValue, panel)
+        state.RegionColors(state.iColorRegion).Colors(state.RegionColors(state.iColorRegion).ColorCount).Values(channel) = CInt(channelValue)
+        ConvertColorSpace(state.RegionColors(state.iColorRegion).ColorCount, -1, state.RegionColors(state.iColorRegion))
+        ' PaintMode is 1 only while the control value is written.
+        state.PaintMode = 1
+        CallByName(CObj(panel.Controls(ResourceStrings.GetString(532561)))(channel), ResourceStrings.GetString(45174), CallType.Let, CStr(state.RegionColors(state.iColorRegion).Colors(state.RegionColors(state.iColorRegion).ColorCount).Values(channel)))
+        state.PaintMode = 0
         ' Modes 1 to 3, and any mode not listed, need no extra view refresh.
         Select Case state.Mode
             Case 0
-                CallByName(CObj(panel.Controls(ResourceStrings.GetString(532572)))(0), ResourceStrings.GetString(532579), CallType.Let, System.Drawing.ColorTranslator.FromOle(state.ColorTypes(state.CurrentIndex).ExtraValue))
+                CallByName(CObj(panel.Controls(ResourceStrings.GetString(532572)))(0), ResourceStrings.GetString(532579), CallType.Let, System.Drawing.ColorTranslator.FromOle(state.RegionColors(state.iColorRegion).ExtraValue))
             Case 1, 2, 3
             Case 4
                 PanelActions.UpdateHueView(0, state, panel)
@@ -231,14 +231,14 @@ Partial Module ColorConversion
     Public Sub RefreshChannelValues(ByRef colorValue As Integer, ByRef state As PlotData.ColorPanelState, ByRef panel As BRAVATRO.PanelFrm)
         ' Pending UI messages are processed before the state is changed.
         System.Windows.Forms.Application.DoEvents()
-        state.ColorTypes(state.CurrentIndex).ExtraValue = colorValue
+        state.RegionColors(state.iColorRegion).ExtraValue = colorValue
         Dim channel As Short
         Dim channelValue As Single
         ' Converts the stored color value into the current model before each of its three channels
         ' is pushed to the panel.
-        ConvertColorSpace(-1, state.ColorTypes(state.CurrentIndex).ColorCount, state.ColorTypes(state.CurrentIndex))
+        ConvertColorSpace(-1, state.RegionColors(state.iColorRegion).ColorCount, state.RegionColors(state.iColorRegion))
         For channel = 0 To 2
-            channelValue = state.ColorTypes(state.CurrentIndex).Colors(state.ColorTypes(state.CurrentIndex).ColorCount).Values(channel)
+            channelValue = state.RegionColors(state.iColorRegion).Colors(state.RegionColors(state.iColorRegion).ColorCount).Values(channel)
             UpdateChannelValue(state, channel, channelValue, panel)
         Next
     End Sub
