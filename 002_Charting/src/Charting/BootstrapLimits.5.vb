@@ -17,7 +17,7 @@ Partial Module BootstrapLimits
         Dim NB As Integer
         Dim K As Integer
 
-        NB = BootType.Boot.NB
+        NB = BootType.Bootstrap.NB
         Total1 = CInt(BootType.Sample1.N)
         Total2 = CInt(BootType.Sample2.N)
 
@@ -28,18 +28,18 @@ Partial Module BootstrapLimits
             Exit Sub
         End If
 
-        ReDim BootType.Boot.T2B.Diff.X(NB)
-        ReDim BootType.Boot.T2B.M1.X(NB)
-        ReDim BootType.Boot.T2B.M2.X(NB)
+        ReDim BootType.Bootstrap.T2B.Diff.X(NB)
+        ReDim BootType.Bootstrap.T2B.M1.X(NB)
+        ReDim BootType.Bootstrap.T2B.M2.X(NB)
         ' The loop counter is the field Boot.j, so the current resample number is reachable
         ' through BootType inside ComputeGroupMeans.
-        For BootType.Boot.j = 1 To NB
+        For BootType.Bootstrap.j = 1 To NB
             AppHelpers.ResampleIndices(Total1, I2)
             AppHelpers.ResampleIndices(Total2, I3)
 
             ' ComputeGroupMeans runs Redos times on the same I2 and I3; with Redos zero or less it
             ' does not run for this resample.
-            For K = 1 To BootType.Boot.Redos
+            For K = 1 To BootType.Bootstrap.Redos
                 ComputeGroupMeans(Total1, _
                                   Total2, _
                                   I2, _
@@ -49,41 +49,41 @@ Partial Module BootstrapLimits
 
             ' A note is written every 100 resamples: NB = 1000 gives 10 notes, and NB below 100
             ' gives none.
-            If (BootType.Boot.j Mod 100) = 0 Then
-                RichTextHelper.AppendNote(PanelFrm.RichTextBox_Notes, StringTable2.GetText(834732) + CStr(BootType.Boot.j))
+            If (BootType.Bootstrap.j Mod 100) = 0 Then
+                RichTextHelper.AppendNote(PanelFrm.RichTextBox_Notes, StringTable2.GetText(834732) + CStr(BootType.Bootstrap.j))
                 AppHelpers.Tick()
             End If
 
         Next
 
-        BootType.Boot.T2B.M1.Value = BootType.Sample1.Mean
-        BootType.Boot.T2B.M1.Min = -1.7E+308
-        BootType.Boot.T2B.M1.Max = Math.Abs(-1.7E+308)
+        BootType.Bootstrap.T2B.M1.Value = BootType.Sample1.Mean
+        BootType.Bootstrap.T2B.M1.Min = -1.7E+308
+        BootType.Bootstrap.T2B.M1.Max = Math.Abs(-1.7E+308)
         BootstrapRegression.ComputeBootstrapLimits(NB, _
-                                          BootType.Boot.NAlphas, _
-                                          BootType.Boot.Percentiles, _
-                                          BootType.Boot.CL_Type, _
-                                          BootType.Boot.Alpha, _
-                                          BootType.Boot.T2B.M1)
-        BootType.Boot.T2B.M2.Value = BootType.Sample2.Mean
-        BootType.Boot.T2B.M2.Min = -1.7E+308
-        BootType.Boot.T2B.M2.Max = Math.Abs(-1.7E+308)
+                                          BootType.Bootstrap.NAlphas, _
+                                          BootType.Bootstrap.Percentiles, _
+                                          BootType.Bootstrap.CL_Type, _
+                                          BootType.Bootstrap.Alpha, _
+                                          BootType.Bootstrap.T2B.M1)
+        BootType.Bootstrap.T2B.M2.Value = BootType.Sample2.Mean
+        BootType.Bootstrap.T2B.M2.Min = -1.7E+308
+        BootType.Bootstrap.T2B.M2.Max = Math.Abs(-1.7E+308)
         BootstrapRegression.ComputeBootstrapLimits(NB, _
-                                          BootType.Boot.NAlphas, _
-                                          BootType.Boot.Percentiles, _
-                                          BootType.Boot.CL_Type, _
-                                          BootType.Boot.Alpha, _
-                                          BootType.Boot.T2B.M2)
-        BootType.Boot.T2B.Diff.Min = -1.7E+308
-        BootType.Boot.T2B.Diff.Max = Math.Abs(-1.7E+308)
-        BootType.Boot.T2B.Diff.Value = BootType.Sample1.Mean - _
+                                          BootType.Bootstrap.NAlphas, _
+                                          BootType.Bootstrap.Percentiles, _
+                                          BootType.Bootstrap.CL_Type, _
+                                          BootType.Bootstrap.Alpha, _
+                                          BootType.Bootstrap.T2B.M2)
+        BootType.Bootstrap.T2B.Diff.Min = -1.7E+308
+        BootType.Bootstrap.T2B.Diff.Max = Math.Abs(-1.7E+308)
+        BootType.Bootstrap.T2B.Diff.Value = BootType.Sample1.Mean - _
                                      BootType.Sample2.Mean
         BootstrapRegression.ComputeBootstrapLimits(NB, _
-                                          BootType.Boot.NAlphas, _
-                                          BootType.Boot.Percentiles, _
-                                          BootType.Boot.CL_Type, _
-                                          BootType.Boot.Alpha, _
-                                          BootType.Boot.T2B.Diff)
+                                          BootType.Bootstrap.NAlphas, _
+                                          BootType.Bootstrap.Percentiles, _
+                                          BootType.Bootstrap.CL_Type, _
+                                          BootType.Bootstrap.Alpha, _
+                                          BootType.Bootstrap.T2B.Diff)
 
     End Sub
 
@@ -102,7 +102,7 @@ Partial Module BootstrapLimits
         Dim NB As Integer
         Dim K As Integer
 
-        NB = BOOT2B.Boot.NB
+        NB = BOOT2B.Bootstrap.NB
         Total1 = CInt(BOOT2B.Sample1.N)
         Total2 = CInt(BOOT2B.Sample2.N)
 
@@ -111,14 +111,14 @@ Partial Module BootstrapLimits
             Exit Sub
         End If
 
-        ReDim BOOT2B.Boot.T2B.Diff.X(NB)
-        ReDim BOOT2B.Boot.T2B.M1.X(NB)
-        ReDim BOOT2B.Boot.T2B.M2.X(NB)
-        For BOOT2B.Boot.j = 1 To NB
+        ReDim BOOT2B.Bootstrap.T2B.Diff.X(NB)
+        ReDim BOOT2B.Bootstrap.T2B.M1.X(NB)
+        ReDim BOOT2B.Bootstrap.T2B.M2.X(NB)
+        For BOOT2B.Bootstrap.j = 1 To NB
             AppHelpers.ResampleIndices(Total1, I2)
             AppHelpers.ResampleIndices(Total2, I3)
 
-            For K = 1 To BOOT2B.Boot.Redos
+            For K = 1 To BOOT2B.Bootstrap.Redos
                 ComputeGroupMeans(Total1, _
                                   Total2, _
                                   I2, _
@@ -126,8 +126,8 @@ Partial Module BootstrapLimits
                                   BOOT2B)
             Next K
 
-            If (BOOT2B.Boot.j Mod 100) = 0 Then
-                RichTextHelper.AppendNote(PanelFrm.RichTextBox_Notes, StringTable2.GetText(834732) + CStr(BOOT2B.Boot.j))
+            If (BOOT2B.Bootstrap.j Mod 100) = 0 Then
+                RichTextHelper.AppendNote(PanelFrm.RichTextBox_Notes, StringTable2.GetText(834732) + CStr(BOOT2B.Bootstrap.j))
                 AppHelpers.Tick()
             End If
 
@@ -135,35 +135,35 @@ Partial Module BootstrapLimits
 
         ' Value, Min and Max must be set before the limits call, since reflected limits use Value
         ' and are clamped to Min and Max. Bounds of 1.7E+308 leave them effectively unclamped.
-        BOOT2B.Boot.T2B.M1.Value = BOOT2B.Sample1.Mean
-        BOOT2B.Boot.T2B.M1.Min = -1.7E+308
-        BOOT2B.Boot.T2B.M1.Max = Math.Abs(-1.7E+308)
+        BOOT2B.Bootstrap.T2B.M1.Value = BOOT2B.Sample1.Mean
+        BOOT2B.Bootstrap.T2B.M1.Min = -1.7E+308
+        BOOT2B.Bootstrap.T2B.M1.Max = Math.Abs(-1.7E+308)
         ' Percentiles is passed as the Alp argument and Alpha as the percent array a().
         ComputeSummaryLimits(NB, _
-                             BOOT2B.Boot.NAlphas, _
-                             BOOT2B.Boot.Percentiles, _
-                             BOOT2B.Boot.CL_Type, _
-                             BOOT2B.Boot.Alpha, _
-                             BOOT2B.Boot.T2B.M1)
-        BOOT2B.Boot.T2B.M2.Value = BOOT2B.Sample2.Mean
-        BOOT2B.Boot.T2B.M2.Min = -1.7E+308
-        BOOT2B.Boot.T2B.M2.Max = Math.Abs(-1.7E+308)
+                             BOOT2B.Bootstrap.NAlphas, _
+                             BOOT2B.Bootstrap.Percentiles, _
+                             BOOT2B.Bootstrap.CL_Type, _
+                             BOOT2B.Bootstrap.Alpha, _
+                             BOOT2B.Bootstrap.T2B.M1)
+        BOOT2B.Bootstrap.T2B.M2.Value = BOOT2B.Sample2.Mean
+        BOOT2B.Bootstrap.T2B.M2.Min = -1.7E+308
+        BOOT2B.Bootstrap.T2B.M2.Max = Math.Abs(-1.7E+308)
         ComputeSummaryLimits(NB, _
-                             BOOT2B.Boot.NAlphas, _
-                             BOOT2B.Boot.Percentiles, _
-                             BOOT2B.Boot.CL_Type, _
-                             BOOT2B.Boot.Alpha, _
-                             BOOT2B.Boot.T2B.M2)
-        BOOT2B.Boot.T2B.Diff.Min = -1.7E+308
-        BOOT2B.Boot.T2B.Diff.Max = Math.Abs(-1.7E+308)
-        BOOT2B.Boot.T2B.Diff.Value = BOOT2B.Sample1.Mean - _
+                             BOOT2B.Bootstrap.NAlphas, _
+                             BOOT2B.Bootstrap.Percentiles, _
+                             BOOT2B.Bootstrap.CL_Type, _
+                             BOOT2B.Bootstrap.Alpha, _
+                             BOOT2B.Bootstrap.T2B.M2)
+        BOOT2B.Bootstrap.T2B.Diff.Min = -1.7E+308
+        BOOT2B.Bootstrap.T2B.Diff.Max = Math.Abs(-1.7E+308)
+        BOOT2B.Bootstrap.T2B.Diff.Value = BOOT2B.Sample1.Mean - _
                                      BOOT2B.Sample2.Mean
         ComputeSummaryLimits(NB, _
-                             BOOT2B.Boot.NAlphas, _
-                             BOOT2B.Boot.Percentiles, _
-                             BOOT2B.Boot.CL_Type, _
-                             BOOT2B.Boot.Alpha, _
-                             BOOT2B.Boot.T2B.Diff)
+                             BOOT2B.Bootstrap.NAlphas, _
+                             BOOT2B.Bootstrap.Percentiles, _
+                             BOOT2B.Bootstrap.CL_Type, _
+                             BOOT2B.Bootstrap.Alpha, _
+                             BOOT2B.Bootstrap.T2B.Diff)
 
     End Sub
 
