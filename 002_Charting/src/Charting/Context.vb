@@ -1,0 +1,55 @@
+Namespace Charting
+Partial Module Context
+
+    ''' <summary>
+    ''' One row of a solver's table: its number and name (Id/Name, Number/Variable, Family), its
+    ''' values or coefficients over the columns, its bounds or constant and its status or
+    ''' direction; the quadratic-programming rows keep their label and results in Lb, X, gAvgC,
+    ''' gResid and gStdUS.
+    ''' </summary>
+    Public Structure DataRecord2
+        Public Id As Integer
+        Public Number As Integer
+        Public Name As String
+        Public Variable As String
+        Public Family As String
+        Public Values() As Double
+        Public Coefficients() As Double
+        Public Constant As Double
+        Public Min As Double
+        Public Max As Double
+        Public Target As Double
+        Public Status As Integer
+        Public Response As Integer
+        Public Direction As Integer
+        Public obsIndex As Integer
+        Public Lb As String
+        Public X() As Double
+        Public gAvgC As String
+        Public gResid As Double
+        Public gStdUS As Integer
+    End Structure
+
+    ''' <summary>
+    ''' One locus of an individual: the allele it holds and whether it is missing.
+    ''' </summary>
+    Public Structure DataRecord
+        Public AlleleIndex As Integer
+        Public MissingState As Integer
+    End Structure
+
+    ''' <summary>
+    ''' The number formats of a report's columns.
+    ''' </summary>
+    Public Structure ColumnOptionsType
+        Public LabelFormat As String
+        Public CountFormat As String
+        Public MeanFormat As String
+        Public VarianceFormat As String
+        Public DetailFormat As String
+        Public SummaryFormat As String
+        Public ConstantFormat As String
+    End Structure
+
+End Module
+End Namespace
