@@ -76,5 +76,47 @@ Partial Module CurveFit
         Public Precedence As Integer
     End Structure
 
+    ''' <summary>
+    ''' A range on a report axis: its bounds, floor and ceiling, span, step and delta; the
+    ''' interval ranges add their limits, standard error and degrees of freedom.
+    ''' </summary>
+    Public Structure RulerOptions
+        Public LowerBound As Double
+        Public UpperBound As Double
+        Public Floor As Double
+        Public Ceiling As Double
+        Public Span As Double
+        Public RangeDelta As Double
+        Public Increment As Double
+        Public Lower As Double
+        Public Upper As Double
+        Public LowerLimit As Double
+        Public UpperLimit As Double
+        Public StandardError As Double
+        Public DegreesOfFreedom As Double
+    End Structure
+
+    ''' <summary>
+    ''' One row of a two-period comparison: its group and variable, the values of the two
+    ''' periods (modelHeader, modelFooter), their difference and total, and the observed and
+    ''' predicted values.
+    ''' </summary>
+    Public Structure DataPoint
+        Public Group As Integer
+        Public Cells As Integer
+        Public obsIndex As Integer
+        Public Variable As String
+        Public modelHeader As Double
+        Public modelFooter As Double
+        Public Difference As Double
+        Public Total As Double
+        Public Value1 As Double
+        Public Value2 As Double
+        Public Observed As Double
+        Public Predicted As Double
+        Public AvgBrain As Double
+        Public StDevMri As Double
+    End Structure
+
 End Module
 End Namespace
