@@ -204,14 +204,14 @@ Namespace BRAVATRO
                                     ReportSettings.VariablesEdited = True
                                 Case 2
                                     GrdFrmLoadedFlag = False
-                                    SpanValue = ExportHelpers.GetVariableFieldValue(ImportSettings.VariableField.ColumnSpan, Col)
+                                    SpanValue = ExportHelpers.GetFieldValue(ImportSettings.VariableField.ColumnSpan, Col)
                                     ExportHelpers.ApplyCellChange(SpanValue, ImportSettings.VariableField.ColumnSpan, Col)
                                     GrdFrmLoadedFlag = True
                                 Case 3
                                     ExportHelpers.ApplyColumnCellType(Col)
                                 Case 6
                                     GrdFrmLoadedFlag = False
-                                    HeaderValue = ExportHelpers.GetVariableFieldValue(ImportSettings.VariableField.Header2, Col)
+                                    HeaderValue = ExportHelpers.GetFieldValue(ImportSettings.VariableField.Header2, Col)
                                     ExportHelpers.ApplyCellChange(HeaderValue, ImportSettings.VariableField.Header2, Col)
                                     GrdFrmLoadedFlag = True
                                 Case 8, 9

@@ -263,7 +263,7 @@ Public NotInheritable Class MaxFlowCode
                 JCount = JCount + 1
                 c(JCount).Var.VarNo = Result
                 c(JCount).Fixed = 0
-                c(JCount).Var.DataType = CType(ExportHelpers.PntrToVarType(ImportSettings.VariableField.ColumnSpan, Result), ValueModule.DataKind)
+                c(JCount).Var.DataType = CType(ExportHelpers.GetFieldValue(ImportSettings.VariableField.ColumnSpan, Result), ValueModule.DataKind)
                 StorageHelper.WarnVarType(c(JCount))
         End Select
     End Sub

@@ -258,7 +258,7 @@ Public NotInheritable Class ShortestRouteCode
             CountB = CountB + 1
             TopF(CountB).Var.VarNo = varNo
             TopF(CountB).Fixed = 0
-            TopF(CountB).Var.DataType = Charting.ExportHelpers.GetColumnType(Charting.ImportSettings.VariableField.ColumnSpan, varNo)
+            TopF(CountB).Var.DataType = Charting.ExportHelpers.GetFieldValue(Charting.ImportSettings.VariableField.ColumnSpan, varNo)
             Call Charting.StorageHelper.InitFactor(TopF(CountB))
         End If
 

@@ -287,7 +287,7 @@ Namespace BRAVATRO
                 NF = NF + 1
                 Factor(NF).Var.VarNo = FV
                 Factor(NF).Fixed = 0
-                Factor(NF).Var.DataType = CType(ExportHelpers.GetVariableProperty(ImportSettings.VariableField.ColumnSpan, FV), ValueModule.DataKind)
+                Factor(NF).Var.DataType = CType(ExportHelpers.GetFieldValue(ImportSettings.VariableField.ColumnSpan, FV), ValueModule.DataKind)
                 StorageHelper.SetFactorType(Factor(NF))
             End If
         End Sub

@@ -347,6 +347,58 @@ Partial Module ExportHelpers
     End Sub
 
     ''' <summary>
+    ''' One field of a variable's information, read from the variable sheet where ApplyCellChange
+    ''' writes it: row field + 1, column = the variable number (both 1-based).
+    ''' </summary>
+    Public Function GetFieldValue(ByVal field As ImportSettings.VariableField, ByVal column As Integer) As Object
+        Return GetCellValue(AppContext.ChartFormFactory.ActiveForm.VariableSheet, field + 1, column)
+    End Function
+
+    ''' <summary>
+    ''' The value of variable v.VarNo in row v.Row of the data sheet (both 1-based). An empty cell,
+    ''' a value in v.Missing(1 to NumMissing), a non-number for a numeric variable or a transform
+    ''' outside its domain sets v.IsMissing and gives "". A numeric value goes through the
+    ''' variable's power transform (powertrans, addconstant); a date is read as its day number.
+    ''' </summary>
+    Public Function GetRowValue(ByRef v As ValueModule.ValueType) As Object
+        Dim value As Object = GetCellValue(AppContext.ChartFormFactory.ActiveForm.DataSheet, v.Row, v.VarNo)
+        Dim index As Integer
+        v.IsMissing = False
+        If value Is Nothing OrElse Trim(CStr(value)) = "" Then
+            v.IsMissing = True
+            Return ""
+        End If
+        For index = 1 To v.NumMissing
+            If CStr(v.Missing(index)) = CStr(value) Then
+                v.IsMissing = True
+                Return ""
+            End If
+        Next index
+        Select Case v.InternalType
+            Case BRAVATRO.Enums._InternalType.Numeric
+                If Not IsNumeric(value) Then
+                    v.IsMissing = True
+                    Return ""
+                End If
+                value = ApplyForwardTransform(v.powertrans, v.addconstant, CDbl(value))
+                If value = -1.7E+308 Then
+                    v.IsMissing = True
+                    Return ""
+                End If
+            Case BRAVATRO.Enums._InternalType.Date
+                If TypeOf value Is Date Then
+                    value = CDate(value).ToOADate()
+                ElseIf IsDate(value) Then
+                    value = CDate(value).ToOADate()
+                ElseIf Not IsNumeric(value) Then
+                    v.IsMissing = True
+                    Return ""
+                End If
+        End Select
+        Return value
+    End Function
+
+    ''' <summary>
     ''' Does nothing for column 0 or less. The variable sheet row is field + 1.
     ''' </summary>
     Public Sub ApplyCellChange(ByVal value As Object, _

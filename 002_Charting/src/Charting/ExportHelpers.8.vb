@@ -92,13 +92,13 @@ Partial Module ExportHelpers
 				For index = 1 To Tolerances.MaxColumns
 					' ColumnSpan entries show the data kind name. SortAndSplitRows always puts
 					' them in the second group.
-					Conds(index) = DataKindName(GetVariableFieldValue(field, index))
+					Conds(index) = DataKindName(GetFieldValue(field, index))
 				Next index
 
 			Case Else
 				For index = 1 To Tolerances.MaxColumns
 					'
-					value = CStr(GetVariableFieldValue(field, index))
+					value = CStr(GetFieldValue(field, index))
 					'
 					If (value <> "") Then
 						' Values are cut to 30 characters before wrapping. Empty values stay
