@@ -152,7 +152,7 @@ Partial Public NotInheritable Class VarSelFrm
     End Sub
 
     Private Sub ApplyColumnType(ByVal CurrCol As Integer)
-        Dim cellLabel As String = CStr(ExportHelpers.GetVariableInfo(ImportSettings.VariableField.Format2, CurrCol))
+        Dim cellLabel As String = CStr(ExportHelpers.GetFieldValue(ImportSettings.VariableField.Format2, CurrCol))
         ' Kinds other than these three keep the sheet's default cell type and editor.
         Select Case ExportHelpers.VariableTypeFromCol(CurrCol)
             Case ValueModule.DataKind.Ascending2

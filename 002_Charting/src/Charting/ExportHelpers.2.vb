@@ -23,8 +23,8 @@ Partial Module ExportHelpers
     ''' when skipSheet is True, so the stream stays aligned for the next section.
     ''' </summary>
     Public Sub SyncSheetSize(ByRef newColumns As Integer, ByRef newRows As Integer, ByVal file As DataFile, ByVal skipSheet As Boolean)
-        newColumns = file.ReadInt32
-        newRows = file.ReadInt32
+        newColumns = file.ReadInteger
+        newRows = file.ReadInteger
         If Not skipSheet Then
             Dim form As BRAVATRO.GridForm = AppContext.ChartFormFactory.ActiveForm
             'Set spreadsheet
@@ -59,7 +59,7 @@ Partial Module ExportHelpers
         For varIndex = 1 To count
             infos(varIndex).Name = file.ReadString
             infos(varIndex).Label = file.ReadString
-            infos(varIndex).DataType = file.ReadInt16
+            infos(varIndex).DataType = file.ReadShort
             infos(varIndex).Format = file.ReadString
             ' Passing False reverses the conversion WriteVariableInfo applies with True.
             infos(varIndex).ValueLabel = ReplaceDelimiters(file.ReadString, False, False)
@@ -76,7 +76,7 @@ Partial Module ExportHelpers
                 Dim arrMinMaxValue As Double = file.ReadDouble
             Next valueIndex
             For posIndex = 1 To 5
-                Dim arrRowPos As Integer = file.ReadInt32
+                Dim arrRowPos As Integer = file.ReadInteger
             Next posIndex
             For flagIndex = 1 To 5
                 Dim arrGroup As Boolean = file.ReadBoolean
@@ -205,8 +205,8 @@ Partial Module ExportHelpers
 
     Public Sub WriteGridCells(ByVal file As DataFile)
         Dim interval, row, column As Integer
-        Dim columnCount As Integer = file.ReadInt32
-        Dim rowCount As Integer = file.ReadInt32
+        Dim columnCount As Integer = file.ReadInteger
+        Dim rowCount As Integer = file.ReadInteger
         Dim batchCount As Integer = 0
         ' Wider sheets report progress more often. Example: 120 columns gives a 200-row interval.
         If columnCount < 50 Then
@@ -299,7 +299,7 @@ Partial Module ExportHelpers
                 isUnderline = file.ReadBoolean()
                 isStrikeout = file.ReadBoolean()
                 ' The colour is stored as an ARGB Int32.
-                colorText = CStr(file.ReadInt32)
+                colorText = CStr(file.ReadInteger)
                 If isBold Then style = style Or FontStyle.Bold
                 If isItalic Then style = style Or FontStyle.Italic
                 If isUnderline Then style = style Or FontStyle.Underline

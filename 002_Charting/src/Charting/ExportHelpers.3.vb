@@ -56,13 +56,13 @@ Partial Module ExportHelpers
         End If
         ' The data written is the count followed by one row number and height pair per row, so a
         ' reader must take exactly 2 * count further values.
-        PackedData.AppendCol(AppliedRowCount)
+        PackedData.Write(AppliedRowCount)
 
         For RowIndex = 1 To AppliedRowCount
-            PackedData.AppendCol(RowNbr(RowIndex))
+            PackedData.Write(RowNbr(RowIndex))
             ' Heights are converted to standard DPI before writing, so the stored value does not
             ' depend on the display scaling in use.
-            PackedData.AppendCol(CSng(DpiScaler.ToStandardDpi(SingleColArray(RowIndex))))
+            PackedData.Write(CSng(DpiScaler.ToStandardDpi(SingleColArray(RowIndex))))
         Next
 
         ReDim SingleColArray(0)

@@ -154,7 +154,7 @@ Partial Module ExportHelpers
         Dim firstColumn As Integer
         Dim lastColumn As Integer
         Dim buffer As System.Text.StringBuilder     'STRING BUFFER (FOR SPEED)
-        ' Turns the 0-based range into 1-based inclusive bounds for CellValue. For example, Row=0
+        ' Turns the 0-based range into 1-based inclusive bounds for GetCellValue. For example, Row=0
         ' and RowCount=3 give rows 1 to 3.
         firstRow = range.Row + 1 : lastRow = range.Row + range.RowCount : firstColumn = range.Column + 1 : lastColumn = range.Column + range.ColumnCount
         delimiter = StringTable2.GetText(171779)
@@ -164,7 +164,7 @@ Partial Module ExportHelpers
             ' Status is shown every 10000 rows and cleared once the copy ends.
             If rowIndex Mod 10000 = 0 Then ShowStatus(StringTable2.GetText(1232575) & rowIndex, False, True)
             For columnIndex As Integer = firstColumn To lastColumn
-                buffer.Append(CStr(CellValue(sheet, rowIndex, columnIndex)))
+                buffer.Append(CStr(GetCellValue(sheet, rowIndex, columnIndex)))
                 ' The delimiter goes only between columns, so no line ends with one.
                 If (columnIndex <> lastColumn) Then buffer.Append(delimiter)
             Next columnIndex
@@ -193,7 +193,7 @@ Partial Module ExportHelpers
             ' Rows for which TryAdvance returns False are left out completely, separator included.
             If ConditionChecker.TryAdvance(rowIndex) Then
                 For columnIndex As Integer = firstColumn To lastColumn
-                    buffer.Append(CStr(CellValue(sheet, rowIndex, columnIndex)))
+                    buffer.Append(CStr(GetCellValue(sheet, rowIndex, columnIndex)))
                     If (columnIndex <> lastColumn) Then buffer.Append(delimiter)
                 Next columnIndex
                 If rowIndex < lastRow Then buffer.Append(StringTable2.GetText(175687))

@@ -329,7 +329,7 @@ Partial Module ExportHelpers
                 If sheet Is AppContext.ChartFormFactory.ActiveForm.DataSheet Then
                     ' Only the data sheet converts the value by the column's kind. The variable
                     ' sheets keep the value as given.
-                    value = SpreadHelpers.ConvertValueByKind(value, GetColumnKind(column))
+                    value = SpreadHelpers.ConvertValueByKind(value, GetVarType(column))
                 End If
                 sheet.SetValue(row - 1, column - 1, value)
             End If
@@ -352,6 +352,21 @@ Partial Module ExportHelpers
     ''' </summary>
     Public Function GetFieldValue(ByVal field As ImportSettings.VariableField, ByVal column As Integer) As Object
         Return GetCellValue(AppContext.ChartFormFactory.ActiveForm.VariableSheet, field + 1, column)
+    End Function
+
+    ''' <summary>The data kind of variable varNo (its ColumnSpan field, as ReadVarInfoField reads it).</summary>
+    Public Function GetVarType(ByVal varNo As Integer) As ValueModule.DataKind
+        Return CType(CInt(GetFieldValue(ImportSettings.VariableField.ColumnSpan, varNo)), ValueModule.DataKind)
+    End Function
+
+    ''' <summary>The format of variable varNo (its Format2 field).</summary>
+    Public Function GetVariableFormat(ByVal varNo As Integer) As String
+        Return CStr(GetFieldValue(ImportSettings.VariableField.Format2, varNo))
+    End Function
+
+    ''' <summary>The label of variable varNo (its ColumnHeader2 field).</summary>
+    Public Function GetVariableLabel(ByVal varNo As Integer) As String
+        Return CStr(GetFieldValue(ImportSettings.VariableField.ColumnHeader2, varNo))
     End Function
 
     ''' <summary>

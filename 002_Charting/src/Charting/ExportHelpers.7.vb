@@ -273,10 +273,10 @@ Partial Module ExportHelpers
         For i = 1 To Num
             FactorInfo(i).Var.VarNo = VarNums(i)
             FactorInfo(i).Var.DataType = GetVarType(VarNums(i))
-            FactorInfo(i).Var.Format = GetFormatString(VarNums(i))
+            FactorInfo(i).Var.Format = GetVariableFormat(VarNums(i))
             ' LabelType 0 puts the constant and transform wording into the stored name.
             FactorInfo(i).VarName = BuildLabel(0, Constant, Power, FactorInfo(i).Var.VarNo)
-            FactorInfo(i).VarLabel = GetVarLabel(FactorInfo(i).Var.VarNo)
+            FactorInfo(i).VarLabel = GetVariableLabel(FactorInfo(i).Var.VarNo)
 
             ' Get value order information
             ParseValueOrder(FactorInfo(i).Var)

@@ -20,8 +20,8 @@ Partial Friend Module ExportHelpers
 
         ' The format is read before the Select so the combo and check cell types are built from
         ' the column's own stored format.
-        FormatD = CStr(GetVarInfo(ImportSettings.VariableField.Format2, C))
-        DType = DisplayType(C)
+        FormatD = CStr(GetFieldValue(ImportSettings.VariableField.Format2, C))
+        DType = GetVarType(C)
         Select Case DType
             Case ValueModule.DataKind.Ascending2
                 MCellType = New ValueModule.ComboCellType(FormatD, C)

@@ -319,7 +319,7 @@ Partial Module ExportHelpers
 
     Public Sub ReadValueLabels(ByRef ValueLabels As ImportSettings.ValueLabelSet, ByVal f As DataFile)
 
-        ValueLabels.LabelCount = f.ReadInt32()
+        ValueLabels.LabelCount = f.ReadInteger()
         ' The count is checked before the ReDim, so a corrupt count throws InvalidDataException
         ' instead of sizing a huge array.
         CheckStoredCount(ValueLabels.LabelCount, f)
@@ -331,7 +331,7 @@ Partial Module ExportHelpers
         For i = 1 To ValueLabels.LabelCount
 
             ValueLabels.LabelLists(i).Name = f.ReadString()
-            ValueLabels.LabelLists(i).NumValueLabels = f.ReadInt32()
+            ValueLabels.LabelLists(i).NumValueLabels = f.ReadInteger()
             CheckStoredCount(ValueLabels.LabelLists(i).NumValueLabels, f)
 
             ReDim ValueLabels.LabelLists(i).Values(ValueLabels.LabelLists(i).NumValueLabels), ValueLabels.LabelLists(i).Labels(ValueLabels.LabelLists(i).NumValueLabels)

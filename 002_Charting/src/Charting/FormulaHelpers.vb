@@ -807,7 +807,7 @@ Restart:
                 Dim e As Integer
                 Dim frm As BRAVATRO.GridForm = AppContext.ChartFormFactory.ActiveForm()
                 For e = 1 To frm.TransformTable.Count
-                    If TryApplyFormula(frm.TransformTable.Items(e).VarCount, CStr(ExportHelpers.GetVarInfoValue(ImportSettings.VariableField.Header2, frm.TransformTable.Items(e).VarCount)), frm.TransformTable.Items(e).Format = ImportSettings.ValueFormat.Valid, frm.TransformTable.Items(e).HasValueLabels) AndAlso frm.TransformTable.ManualRecalc Then
+                    If TryApplyFormula(frm.TransformTable.Items(e).VarCount, CStr(ExportHelpers.GetFieldValue(ImportSettings.VariableField.Header2, frm.TransformTable.Items(e).VarCount)), frm.TransformTable.Items(e).Format = ImportSettings.ValueFormat.Valid, frm.TransformTable.Items(e).HasValueLabels) AndAlso frm.TransformTable.ManualRecalc Then
                         If Not AppContext.ChartFormFactory.ActiveForm()._isApplyingFilter Then
                             frm.TransformTable.RecalcPending = True
                         End If
