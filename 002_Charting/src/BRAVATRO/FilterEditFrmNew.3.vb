@@ -130,7 +130,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
 
             ' Position 0 means the name was not found. The column is then treated as Ascending2
             ' with no rows, so the list shows only the values already listed.
-            varPos = ExportHelpers.VarPosition(condition.VarName)
+            varPos = ExportHelpers.FindVariableIndex(condition.VarName)
             If varPos = 0 Then
                 varKind = ValueModule.DataKind.Ascending2
             Else

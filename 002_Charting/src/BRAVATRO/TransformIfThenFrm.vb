@@ -146,7 +146,7 @@ Public NotInheritable Class TransformIfThenFrm
         ' A parsed result name equal to the recoded variable leaves Need_Variable_Name True, so
         ' the user is prompted below.
         If Temp_ResultVarName <> "" Then
-            ResultVariableIndex = ExportHelpers.GetVariableNumberFromSpreadsheet(Temp_ResultVarName)
+            ResultVariableIndex = ExportHelpers.FindVariableIndex(Temp_ResultVarName)
             If UCase(Temp_ResultVarName) = UCase(Selected_Variable_Transformed) Then
                 Btn_OK.Enabled = False
             Else
@@ -255,7 +255,7 @@ Public NotInheritable Class TransformIfThenFrm
     Private Sub Btn_RenameResultVar_Click(ByVal sender As Object, _
                                           ByVal e As System.EventArgs)
         ' The picker opens at the current result variable.
-        ResultVariableIndex = ExportHelpers.GetVariableNumberFromSpreadsheet(Temp_ResultVarName)
+        ResultVariableIndex = ExportHelpers.FindVariableIndex(Temp_ResultVarName)
         Dim result_var = VarSelFrm.PromptForVariable(ResultVariableIndex, _
               ImportSettings.VariableField.Hidden, _
               False, _
@@ -334,7 +334,7 @@ Public NotInheritable Class TransformIfThenFrm
                 'Check if there is a variable number or name  
                 'If a number then convert
                 ResultVariableIndex = _
-                        ExportHelpers.GetVariableNumberFromSpreadsheet(TB_ResultVar.Text)
+                        ExportHelpers.FindVariableIndex(TB_ResultVar.Text)
             Else
                 ResultVariableIndex = VariableIndex
             End If

@@ -230,7 +230,7 @@ cleanup:
                     For i As Integer = 1 To ActiveFilter.NumConditions
                         With ActiveFilter.Conditions(i)
                             If .ConditionType <> ImportSettings.ConditionKind.None2 Then
-                                If ExportHelpers.GetVariableIndex(.VarName) = indx Then
+                                If ExportHelpers.FindVariableIndex(.VarName) = indx Then
                                     Dim t As String = ConditionChecker.BuildFilterCondition(ActiveFilter.Conditions(i), ImportSettings.ConditionFormat.Raw)
                                     If t <> "" Then
                                         s = s & ValueModule.Separator & t

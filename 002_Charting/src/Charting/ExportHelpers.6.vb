@@ -370,6 +370,28 @@ Partial Module ExportHelpers
     End Function
 
     ''' <summary>
+    ''' The number (1-based column) of the variable with this name, compared without case and
+    ''' outer blanks; 0 when no variable has it.
+    ''' </summary>
+    Public Function FindVariableIndex(ByVal name As String) As Integer
+        Dim column As Integer
+        For column = 1 To Tolerances.MaxColumns
+            If UCase(Trim(CStr(GetFieldValue(ImportSettings.VariableField.Column2, column)))) = UCase(Trim(name)) Then
+                Return column
+            End If
+        Next column
+        Return 0
+    End Function
+
+    ''' <summary>
+    ''' The value the variable sheet's ColumnSpan cell holds for a data kind: its number, the
+    ''' value ReadVarInfoField and GetVarType turn back into the kind.
+    ''' </summary>
+    Public Function GetKindIndex(ByVal kind As ValueModule.DataKind) As Integer
+        Return CInt(kind)
+    End Function
+
+    ''' <summary>
     ''' The value of variable v.VarNo in row v.Row of the data sheet (both 1-based). An empty cell,
     ''' a value in v.Missing(1 to NumMissing), a non-number for a numeric variable or a transform
     ''' outside its domain sets v.IsMissing and gives "". A numeric value goes through the

@@ -242,7 +242,7 @@ Partial Friend Module ExportHelpers
                     End If
                 Next
             Else
-                If ToDataKind(CStr(fpSheet.Columns(col - 1).Tag)) = ValueModule.DataKind.Ascending2 Then
+                If GetFieldType(CStr(fpSheet.Columns(col - 1).Tag)) = ValueModule.DataKind.Ascending2 Then
                     CellType = ResourceStrings.GetString(267715)
                 Else
                     CellType = ResourceStrings.GetString(171782)
