@@ -472,7 +472,7 @@ Namespace Charting
                 vmin(varIndex) = Math.Abs(-(1.7E+308))
                 vmax(varIndex) = -1.7E+308
             Next varIndex
-            numRows = ExportHelpers.GetNumRows() 'NumRows
+            numRows = ExportHelpers.GetLastDataRow() 'NumRows
             Dim varNos(0 To numVars) As Integer
             For varIndex = 1 To numVars
                 ' factors is read at firstVar+1 through firstVar+numVars, so it must have at least

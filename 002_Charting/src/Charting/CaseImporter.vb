@@ -383,7 +383,7 @@ Friend NotInheritable Class CaseImporter
             strNotes &= StringTable2.GetText(1013249) & CStr(spectr1_2.VarCount) & StringTable2.GetText(175687)
             ' The reported row count is the sheet's last row, which includes any kept unmatched
             ' rows.
-            strNotes &= StringTable2.GetText(1013284) & CStr(ExportHelpers.GetLastRow()) & StringTable2.GetText(175687)
+            strNotes &= StringTable2.GetText(1013284) & CStr(ExportHelpers.GetLastDataRow()) & StringTable2.GetText(175687)
 
             RichTextHelper.AppendNote(panel.RichTextBox_Notes, strNotes)
             ExportHelpers.ShowStatus(StringTable2.GetText(1013309), False, False)

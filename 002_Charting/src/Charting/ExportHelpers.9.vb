@@ -73,6 +73,28 @@ Partial Friend Module ExportHelpers
         Return foundRow
     End Function
 
+    ''' <summary>The last row (1-based) of the data sheet that holds data; 0 when it is empty.</summary>
+    Public Function GetLastDataRow() As Integer
+        Return Charting.AppContext.ActiveForm.ActiveForm().DataSheet.NonEmptyRowCount
+    End Function
+
+    ''' <summary>The last column (1-based) of the data sheet that holds data; 0 when it is empty.</summary>
+    Public Function GetLastDataColumn() As Integer
+        Return Charting.AppContext.ActiveForm.ActiveForm().DataSheet.NonEmptyColumnCount
+    End Function
+
+    ''' <summary>
+    ''' The last row (1-based) of column col (1-based) of the sheet whose cell holds a value; 0 when
+    ''' the column is empty.
+    ''' </summary>
+    Public Function LastDataRow(ByVal sheet As FarPoint.Win.Spread.SheetView, ByVal col As Integer) As Integer
+        Dim row As Integer
+        For row = sheet.NonEmptyRowCount To 1 Step -1
+            If GetCellValue(sheet, row, col) IsNot Nothing Then Return row
+        Next row
+        Return 0
+    End Function
+
     ''' <summary>
     ''' Despite the loop variable name, topRow and height select 0-based column indexes topRow ..
     ''' topRow + height - 1. The result is the highest 1-based filled row over those columns, or 0

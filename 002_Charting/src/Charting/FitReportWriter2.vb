@@ -212,7 +212,7 @@ Partial Friend NotInheritable Class FitReportWriter2
     d.Vt(1).VarNo = d.XVar
     d.Vt(2).VarNo = d.YVar
     Dim MaxR As Integer
-    MaxR = ExportHelpers.GetNumberOfRows()
+    MaxR = ExportHelpers.GetLastDataRow()
     Dim x As Integer
     ' NumObs is the last filled row over X and Y, not a count of complete pairs: X to row 40 and Y
     ' to 37 gives 40.

@@ -25,7 +25,7 @@ Namespace Charting
             ' ObsValues is indexed by column number, so it must reach the highest column any role
             ' variable uses.
             ReDim ObsValues(KM.MaxColUsed)
-            NumRows = ExportHelpers.NumDataRows()
+            NumRows = ExportHelpers.GetLastDataRow()
             ' One slot per data row; slot 0 is unused because rows are numbered from 1. The array
             ' is trimmed to the accepted count once loading ends.
             ReDim SortRow(NumRows)

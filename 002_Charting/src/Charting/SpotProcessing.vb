@@ -235,9 +235,9 @@ Module SpotProcessing
                         End If
                     ElseIf Len(Trim(a_Programs(113).asnVar(0))) < 1 Then
                         If Math.Abs(a_Programs(gApp.ndx_save(4)).asnVar(0)) > 0 Then
-                            gApp.saveFactor.Var.VarNo = ExportHelpers.LastUsedColumn() + 1
+                            gApp.saveFactor.Var.VarNo = ExportHelpers.GetLastDataColumn() + 1
                         Else
-                            gApp.saveFactor.Var.VarNo = ExportHelpers.LastUsedColumn()
+                            gApp.saveFactor.Var.VarNo = ExportHelpers.GetLastDataColumn()
                         End If
                     Else
                         gApp.saveResults = 0
@@ -258,7 +258,7 @@ Module SpotProcessing
                             Err.Raise(33000)
                         End If
                     ElseIf Len(Trim(a_Programs(123).asnVar(0))) < 1 Then
-                        gApp.idFactor.Var.VarNo = ExportHelpers.LastUsedColumn()
+                        gApp.idFactor.Var.VarNo = ExportHelpers.GetLastDataColumn()
                     Else
                         gApp.saveIds = 0
                         Err.Description = StringTable2.GetText(1022494)
