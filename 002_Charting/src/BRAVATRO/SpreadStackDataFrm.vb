@@ -320,7 +320,7 @@ ErrorHandler:
                         If myStackObj.RemoveMissingVals = True Then
                             For j = 1 To myStackObj.MaxRowCount
                                 For x = 1 To myStackObj.TotalNumStackColumns
-                                    Dim myCell As Object = ExportHelpers.GetSpreadCellValue(AppContext.ChartFormFactory.GetGridForm().GetActiveSheet(), j, myStackObj.StackingColumns(x))
+                                    Dim myCell As Object = ExportHelpers.GetCellValue(AppContext.ChartFormFactory.GetGridForm().GetActiveSheet(), j, myStackObj.StackingColumns(x))
                                     If myCell IsNot Nothing Then
                                         n = n + 1
                                         WriteCellValue(myCell, n, x, j, myStackObj)
@@ -336,7 +336,7 @@ ErrorHandler:
                             For j = 1 To myStackObj.MaxRowCount
                                 For x = 1 To myStackObj.TotalNumStackColumns
                                     n = n + 1
-                                    Dim myCellVal As Object = ExportHelpers.GetSpreadCellValue(AppContext.ChartFormFactory.GetGridForm().GetActiveSheet(), j, myStackObj.StackingColumns(x))
+                                    Dim myCellVal As Object = ExportHelpers.GetCellValue(AppContext.ChartFormFactory.GetGridForm().GetActiveSheet(), j, myStackObj.StackingColumns(x))
                                     WriteCellValue(myCellVal, n, x, j, myStackObj)
                                 Next x
                             Next j
@@ -347,7 +347,7 @@ ErrorHandler:
                         If myStackObj.RemoveMissingVals = True Then
                             For j = 1 To myStackObj.TotalNumStackColumns
                                 For x = 1 To myStackObj.MaxRowCount
-                                    Dim myVal As Object = ExportHelpers.GetSpreadCellValue(AppContext.ChartFormFactory.GetGridForm().GetActiveSheet(), x, myStackObj.StackingColumns(j))
+                                    Dim myVal As Object = ExportHelpers.GetCellValue(AppContext.ChartFormFactory.GetGridForm().GetActiveSheet(), x, myStackObj.StackingColumns(j))
                                     If myVal IsNot Nothing Then
                                         n = n + 1
                                         WriteCellValue(myVal, n, j, x, myStackObj)
@@ -360,7 +360,7 @@ ErrorHandler:
                             For j = 1 To myStackObj.TotalNumStackColumns
                                 For x = 1 To myStackObj.MaxRowCount
                                     n = n + 1
-                                    Dim myCellVal As Object = ExportHelpers.GetSpreadCellValue(AppContext.ChartFormFactory.GetGridForm().GetActiveSheet(), x, myStackObj.StackingColumns(j))
+                                    Dim myCellVal As Object = ExportHelpers.GetCellValue(AppContext.ChartFormFactory.GetGridForm().GetActiveSheet(), x, myStackObj.StackingColumns(j))
                                     WriteCellValue(myCellVal, n, j, x, myStackObj)
                                 Next x
                             Next j
@@ -388,7 +388,7 @@ ErrorHandler:
             Case ImportSettings.LabelDeterminesOrder.NumBeforeReplicate
                 ExportHelpers.SetCellValueSafe(AppContext.ChartFormFactory.GetGridForm().GetActiveSheet(), n, myStackObj.FirstResultColIndex + myStackObj.ReplicateColumn - 1, myCell)
                 For i = 1 To myStackObj.TotalNumLabelColumns
-                    myResultCell = ExportHelpers.GetSpreadCellValue(AppContext.ChartFormFactory.GetGridForm().GetActiveSheet(), x, myStackObj.LabelColumns(i))
+                    myResultCell = ExportHelpers.GetCellValue(AppContext.ChartFormFactory.GetGridForm().GetActiveSheet(), x, myStackObj.LabelColumns(i))
                     ExportHelpers.SetCellValueSafe(AppContext.ChartFormFactory.GetGridForm().GetActiveSheet(), n, myStackObj.FirstResultColIndex + i - 1, myResultCell)
                 Next i
                 If myStackObj.StoreColNamesAsLabels Then
@@ -399,7 +399,7 @@ ErrorHandler:
             Case ImportSettings.LabelDeterminesOrder.NumAfterReplicate
                 ExportHelpers.SetCellValueSafe(AppContext.ChartFormFactory.GetGridForm().GetActiveSheet(), n, myStackObj.FirstResultColIndex, myCell)
                 For i = 1 To myStackObj.TotalNumLabelColumns
-                    myResultCell = ExportHelpers.GetSpreadCellValue(AppContext.ChartFormFactory.GetGridForm().GetActiveSheet(), x, myStackObj.LabelColumns(i))
+                    myResultCell = ExportHelpers.GetCellValue(AppContext.ChartFormFactory.GetGridForm().GetActiveSheet(), x, myStackObj.LabelColumns(i))
                     ExportHelpers.SetCellValueSafe(AppContext.ChartFormFactory.GetGridForm().GetActiveSheet(), n, myStackObj.FirstResultColIndex + 1 + i - 1, myResultCell)
                 Next i
                 If myStackObj.StoreColNamesAsLabels Then

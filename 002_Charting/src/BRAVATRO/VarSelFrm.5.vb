@@ -145,7 +145,7 @@ Partial Public NotInheritable Class VarSelFrm
                 ' Let's lay down a whole grid of numbers
                 ColLen = ExportHelpers.FindLastFilledRow(J, DefaultRowCount)
                 For CurRow = 1 To ColLen
-                    .SetValue(CurRow - 1, J - 1, ExportHelpers.GetCellVal(AppContext.ChartFormFactory.CurrCItems.ECData, CurRow, J))
+                    .SetValue(CurRow - 1, J - 1, ExportHelpers.GetCellValue(AppContext.ChartFormFactory.CurrCItems.ECData, CurRow, J))
                 Next
             Next
         End With

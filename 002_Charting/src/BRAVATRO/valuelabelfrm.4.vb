@@ -82,7 +82,7 @@ Partial Public NotInheritable Class ValueLabelFrm
         ReDim Values(LastRow)
         Count = LastRow
         For N As Integer = 1 To LastRow
-            Values(N) = ExportHelpers.GetCell(AppContext.ChartFormFactory.CurrentProject().DataSheet(), N, ColumnIndex)
+            Values(N) = ExportHelpers.GetCellValue(AppContext.ChartFormFactory.CurrentProject().DataSheet(), N, ColumnIndex)
         Next
         RankUtilities.SortValues(ValueModule.DataKind.Ascending2, Count, Values)
         SpreadSheet_Sheet1.ClearRange(0, 0, SpreadSheet_Sheet1.NonEmptyRowCount, 1, True)
@@ -112,8 +112,8 @@ Partial Public NotInheritable Class ValueLabelFrm
         ReDim VList.Labels(NumNonEmptyRows + 1)
         VList.NumValueLabels = 0
         For I As Integer = 0 To NumNonEmptyRows
-            Dim O As String = Trim(CStr(ExportHelpers.GetCell(SpreadSheet_Sheet1, I + 1, 1)))
-            V = Trim(CStr(ExportHelpers.GetCell(SpreadSheet_Sheet1, I + 1, 2)))
+            Dim O As String = Trim(CStr(ExportHelpers.GetCellValue(SpreadSheet_Sheet1, I + 1, 1)))
+            V = Trim(CStr(ExportHelpers.GetCellValue(SpreadSheet_Sheet1, I + 1, 2)))
             ' A row is dropped only when both its value and its label are blank after trimming.
             If O <> "" Or V <> "" Then
                 VList.NumValueLabels = VList.NumValueLabels + 1

@@ -831,7 +831,7 @@ Partial Module AnalysisRoutines
                 End If
                 For col = 1 To state.LinTests(0).L.NCols
                     state.TestVars(row).Var.Row = col
-                    value = ExportHelpers.GetValue(state.TestVars(row).Var)
+                    value = ExportHelpers.GetRowValue(state.TestVars(row).Var)
                     If value = -1.7E+308 Then
                         value = 0.0#
                     End If

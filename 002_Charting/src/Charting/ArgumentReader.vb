@@ -72,7 +72,7 @@ Module ArgumentReader
 
                 If variable.VarNo <> 0 Then
                     variable.Row = 1
-                    value = ExportHelpers.GetDoubleValue(variable)
+                    value = ExportHelpers.GetRowValue(variable)
                     If variable.IsMissing = False Then found = 1
                 End If
 
@@ -106,7 +106,7 @@ Module ArgumentReader
 
                 If variable.VarNo <> 0 Then
                     variable.Row = 1
-                    value = ExportHelpers.GetDoubleValue(variable)
+                    value = ExportHelpers.GetRowValue(variable)
                     If variable.IsMissing = False Then found = 1
                 End If
 
@@ -165,7 +165,7 @@ Module ArgumentReader
                     ' in values need not match row numbers.
                     For index = 1 To rowCount
                         variable.Row = index
-                        rowValue = ExportHelpers.GetDoubleValue(variable)
+                        rowValue = ExportHelpers.GetRowValue(variable)
                         If variable.IsMissing = False Then
                             valueCount = valueCount + 1
                             ReDim Preserve values(valueCount)

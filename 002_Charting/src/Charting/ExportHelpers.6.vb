@@ -394,42 +394,45 @@ Partial Module ExportHelpers
     ''' <summary>
     ''' The value of variable v.VarNo in row v.Row of the data sheet (both 1-based). An empty cell,
     ''' a value in v.Missing(1 to NumMissing), a non-number for a numeric variable or a transform
-    ''' outside its domain sets v.IsMissing and gives "". A numeric value goes through the
-    ''' variable's power transform (powertrans, addconstant); a date is read as its day number.
+    ''' outside its domain sets v.IsMissing and gives the missing value (-1.7E+308 for a numeric or
+    ''' date variable, "" for text). A numeric value goes through the variable's power transform
+    ''' (powertrans, addconstant); a date is read as its day number.
     ''' </summary>
     Public Function GetRowValue(ByRef v As ValueModule.ValueType) As Object
         Dim value As Object = GetCellValue(AppContext.ChartFormFactory.ActiveForm.DataSheet, v.Row, v.VarNo)
         Dim index As Integer
+        Dim missingValue As Object = ""
+        If v.InternalType = BRAVATRO.Enums._InternalType.Numeric Or v.InternalType = BRAVATRO.Enums._InternalType.Date Then
+            missingValue = -1.7E+308
+        End If
         v.IsMissing = False
         If value Is Nothing OrElse Trim(CStr(value)) = "" Then
             v.IsMissing = True
-            Return ""
+            Return missingValue
         End If
         For index = 1 To v.NumMissing
             If CStr(v.Missing(index)) = CStr(value) Then
                 v.IsMissing = True
-                Return ""
+                Return missingValue
             End If
         Next index
         Select Case v.InternalType
             Case BRAVATRO.Enums._InternalType.Numeric
                 If Not IsNumeric(value) Then
                     v.IsMissing = True
-                    Return ""
+                    Return missingValue
                 End If
                 value = ApplyForwardTransform(v.powertrans, v.addconstant, CDbl(value))
                 If value = -1.7E+308 Then
                     v.IsMissing = True
-                    Return ""
+                    Return missingValue
                 End If
             Case BRAVATRO.Enums._InternalType.Date
-                If TypeOf value Is Date Then
-                    value = CDate(value).ToOADate()
-                ElseIf IsDate(value) Then
+                If IsDate(value) Then
                     value = CDate(value).ToOADate()
                 ElseIf Not IsNumeric(value) Then
                     v.IsMissing = True
-                    Return ""
+                    Return missingValue
                 End If
         End Select
         Return value

@@ -818,7 +818,7 @@ Module TableLayout
             With factors(zc)
                 .Var.Format = ExportHelpers.GetFormat(.Var.VarNo)
                 .VarName = ExportHelpers.BuildLabel(0, 0, 0, .Var.VarNo)
-                .VarLabel = ExportHelpers.GetLabel(.Var.VarNo)
+                .VarLabel = ExportHelpers.GetVariableLabel(.Var.VarNo)
                 If numMissing > 0 Then
                     .Var.NumMissing = numMissing
                     ' Missing is filled from position 1. Element 0 is left unset.
