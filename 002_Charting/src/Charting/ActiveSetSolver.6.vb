@@ -234,19 +234,19 @@ Partial Friend NotInheritable Class ActiveSetSolver
 				End If
 
 				If Stride > 0 Then
-					ExportHelpers.ApplyBandOffset(Perimeter, CurrentIndex, Stride)
+					ExportHelpers.SetCellValue(Perimeter, CurrentIndex, Stride)
 				End If
 
 				If LowerWindowCount > 0 Then
-					ExportHelpers.ApplyBandOffset(Area, CurrentIndex, LowerWindowCount)
+					ExportHelpers.SetCellValue(Area, CurrentIndex, LowerWindowCount)
 				End If
 
 				If BandCount > 0 Then
-					ExportHelpers.ApplyBandOffset(RawValues(CurrentIndex), CurrentIndex, BandCount)
+					ExportHelpers.SetCellValue(RawValues(CurrentIndex), CurrentIndex, BandCount)
 				End If
 
 				If Cycle > 0 Then
-					ExportHelpers.ApplyBandOffset(MarkerArray(CurrentIndex), CurrentIndex, Cycle)
+					ExportHelpers.SetCellValue(MarkerArray(CurrentIndex), CurrentIndex, Cycle)
 				End If
 
 			Next CurrentIndex

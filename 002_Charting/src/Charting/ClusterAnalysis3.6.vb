@@ -214,7 +214,7 @@ Namespace Charting
                 For BlockSize = 1 To ColumnCount
                     For CurrentRow = 1 To Pending
                         ' Row CurrentRow of every column uses that row's factor variable number.
-                        ExportHelpers.ApplyBandOffset(_dataMatrix(CurrentRow, BlockSize), BlockSize, Factors(CurrentRow).Var.VarNo)
+                        ExportHelpers.SetCellValue(_dataMatrix(CurrentRow, BlockSize), BlockSize, Factors(CurrentRow).Var.VarNo)
                     Next CurrentRow
                 Next BlockSize
                 AppHelpers.Tick()

@@ -182,11 +182,11 @@ Partial Friend NotInheritable Class CorrelogramReport
             Height = Cumulative(LastIndex)
             Width = Spans2(LastIndex)
             ' Each adjustment runs only when its setting is above zero.
-            If Bandwidth > 0 Then ExportHelpers.ApplyBandOffset(Depth, Indices(LastIndex), Bandwidth)
+            If Bandwidth > 0 Then ExportHelpers.SetCellValue(Depth, Indices(LastIndex), Bandwidth)
             ' Abscissas2 is adjusted only for rows up to SeriesLength.
-            If Buffer > 0 AndAlso LastIndex <= SeriesLength Then ExportHelpers.ApplyBandOffset(Abscissas2(LastIndex), Indices(LastIndex), Buffer)
-            If Degree > 0 Then ExportHelpers.ApplyBandOffset(Height, Indices(LastIndex), Degree)
-            If Lag > 0 Then ExportHelpers.ApplyBandOffset(Width, Indices(LastIndex), Lag)
+            If Buffer > 0 AndAlso LastIndex <= SeriesLength Then ExportHelpers.SetCellValue(Abscissas2(LastIndex), Indices(LastIndex), Buffer)
+            If Degree > 0 Then ExportHelpers.SetCellValue(Height, Indices(LastIndex), Degree)
+            If Lag > 0 Then ExportHelpers.SetCellValue(Width, Indices(LastIndex), Lag)
         Next LastIndex
     End Sub
 End Class

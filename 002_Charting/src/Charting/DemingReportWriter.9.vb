@@ -233,27 +233,27 @@ Namespace Charting
                                 Case 1
                                     ' Row(I) is converted with CInt, so the target row is the
                                     ' whole-number source row of observation I.
-                                    ExportHelpers.ApplyBandOffset(_regression.Group(GrpNum).YPred_Data(I), CInt(_regression.Group(GrpNum).Row(I)), _storage.SV(J).FCol)
+                                    ExportHelpers.SetCellValue(_regression.Group(GrpNum).YPred_Data(I), CInt(_regression.Group(GrpNum).Row(I)), _storage.SV(J).FCol)
                                 Case 2
-                                    ExportHelpers.ApplyBandOffset(_regression.Group(GrpNum).YPredSE_Data(I), CInt(_regression.Group(GrpNum).Row(I)), _storage.SV(J).FCol)
+                                    ExportHelpers.SetCellValue(_regression.Group(GrpNum).YPredSE_Data(I), CInt(_regression.Group(GrpNum).Row(I)), _storage.SV(J).FCol)
                                 Case 3
-                                    ExportHelpers.ApplyBandOffset(_regression.Group(GrpNum).YPredLCL_Data(I), CInt(_regression.Group(GrpNum).Row(I)), _storage.SV(J).FCol)
+                                    ExportHelpers.SetCellValue(_regression.Group(GrpNum).YPredLCL_Data(I), CInt(_regression.Group(GrpNum).Row(I)), _storage.SV(J).FCol)
                                 Case 4
-                                    ExportHelpers.ApplyBandOffset(_regression.Group(GrpNum).YPredUCL_Data(I), CInt(_regression.Group(GrpNum).Row(I)), _storage.SV(J).FCol)
+                                    ExportHelpers.SetCellValue(_regression.Group(GrpNum).YPredUCL_Data(I), CInt(_regression.Group(GrpNum).Row(I)), _storage.SV(J).FCol)
                                 Case 5
-                                    ExportHelpers.ApplyBandOffset(_regression.Group(GrpNum).Xhat(I), CInt(_regression.Group(GrpNum).Row(I)), _storage.SV(J).FCol)
+                                    ExportHelpers.SetCellValue(_regression.Group(GrpNum).Xhat(I), CInt(_regression.Group(GrpNum).Row(I)), _storage.SV(J).FCol)
                                 Case 6
-                                    ExportHelpers.ApplyBandOffset(_regression.Group(GrpNum).Yhat(I), CInt(_regression.Group(GrpNum).Row(I)), _storage.SV(J).FCol)
+                                    ExportHelpers.SetCellValue(_regression.Group(GrpNum).Yhat(I), CInt(_regression.Group(GrpNum).Row(I)), _storage.SV(J).FCol)
                                 Case 7
-                                    ExportHelpers.ApplyBandOffset(_regression.Group(GrpNum).XResid(I), CInt(_regression.Group(GrpNum).Row(I)), _storage.SV(J).FCol)
+                                    ExportHelpers.SetCellValue(_regression.Group(GrpNum).XResid(I), CInt(_regression.Group(GrpNum).Row(I)), _storage.SV(J).FCol)
                                 Case 8
-                                    ExportHelpers.ApplyBandOffset(_regression.Group(GrpNum).YResid(I), CInt(_regression.Group(GrpNum).Row(I)), _storage.SV(J).FCol)
+                                    ExportHelpers.SetCellValue(_regression.Group(GrpNum).YResid(I), CInt(_regression.Group(GrpNum).Row(I)), _storage.SV(J).FCol)
                                 Case 9
-                                    ExportHelpers.ApplyBandOffset(_regression.Group(GrpNum).RawYResid(I), CInt(_regression.Group(GrpNum).Row(I)), _storage.SV(J).FCol)
+                                    ExportHelpers.SetCellValue(_regression.Group(GrpNum).RawYResid(I), CInt(_regression.Group(GrpNum).Row(I)), _storage.SV(J).FCol)
                                 Case 10
-                                    ExportHelpers.ApplyBandOffset(_regression.Group(GrpNum).WeightedResid(I), CInt(_regression.Group(GrpNum).Row(I)), _storage.SV(J).FCol)
+                                    ExportHelpers.SetCellValue(_regression.Group(GrpNum).WeightedResid(I), CInt(_regression.Group(GrpNum).Row(I)), _storage.SV(J).FCol)
                                 Case 11
-                                    ExportHelpers.ApplyBandOffset(_regression.Group(GrpNum).Weights(I), CInt(_regression.Group(GrpNum).Row(I)), _storage.SV(J).FCol)
+                                    ExportHelpers.SetCellValue(_regression.Group(GrpNum).Weights(I), CInt(_regression.Group(GrpNum).Row(I)), _storage.SV(J).FCol)
                             End Select
                         End If
                     Next J

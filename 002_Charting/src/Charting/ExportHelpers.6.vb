@@ -347,6 +347,13 @@ Partial Module ExportHelpers
     End Sub
 
     ''' <summary>
+    ''' Writes a value into the data sheet at row and column (1-based), through SetCellValueSafe.
+    ''' </summary>
+    Public Sub SetCellValue(ByVal value As Object, ByVal row As Integer, ByVal column As Integer)
+        SetCellValueSafe(AppContext.ChartFormFactory.ActiveForm.DataSheet, row, column, value)
+    End Sub
+
+    ''' <summary>
     ''' One field of a variable's information, read from the variable sheet where ApplyCellChange
     ''' writes it: row field + 1, column = the variable number (both 1-based).
     ''' </summary>

@@ -589,11 +589,11 @@ Partial Module FitReportModule
                         With G(GN).D(Obs)
                             Call BootstrapModule.PredictObservation(Obs, DT, G(GN), PTest)
                             '           **** save predicted values
-                            If (DT.StoreResid > 0) Then Call ExportHelpers.ApplyBandOffset(PTest.Resid, .Row, DT.StoreResid)
-                            If (DT.StoreYhat > 0) Then Call ExportHelpers.ApplyBandOffset(PTest.Yhat, .Row, DT.StoreYhat)
+                            If (DT.StoreResid > 0) Then Call ExportHelpers.SetCellValue(PTest.Resid, .Row, DT.StoreResid)
+                            If (DT.StoreYhat > 0) Then Call ExportHelpers.SetCellValue(PTest.Yhat, .Row, DT.StoreYhat)
                             If (DT.StoreLCL > 0) Or (DT.StoreUCL > 0) Then
-                                If (DT.StoreLCL > 0) Then Call ExportHelpers.ApplyBandOffset(PTest.LCL, .Row, DT.StoreLCL)
-                                If (DT.StoreUCL > 0) Then Call ExportHelpers.ApplyBandOffset(PTest.UCL, .Row, DT.StoreUCL)
+                                If (DT.StoreLCL > 0) Then Call ExportHelpers.SetCellValue(PTest.LCL, .Row, DT.StoreLCL)
+                                If (DT.StoreUCL > 0) Then Call ExportHelpers.SetCellValue(PTest.UCL, .Row, DT.StoreUCL)
                             End If
                         End With
                     Next Obs

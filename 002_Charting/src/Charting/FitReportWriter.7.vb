@@ -510,12 +510,12 @@ Private Sub StoreResults(ByRef fit As CurveFit.CFitType)
                 If fit.StoreResid > 0 Then
                     ' Each value is written as it stands in fit after ComputePredictionBand for
                     ' that row.
-                    ExportHelpers.ApplyBandOffset(fit.ResidSng, fit.Row1, fit.StoreResid)
+                    ExportHelpers.SetCellValue(fit.ResidSng, fit.Row1, fit.StoreResid)
                 End If
-                If fit.StoreYhat > 0 Then ExportHelpers.ApplyBandOffset(fit.YYHat, fit.Row1, fit.StoreYhat)
+                If fit.StoreYhat > 0 Then ExportHelpers.SetCellValue(fit.YYHat, fit.Row1, fit.StoreYhat)
                 If fit.StoreLCL > 0 Or fit.StoreUCL > 0 Then
-                    If fit.StoreLCL > 0 Then ExportHelpers.ApplyBandOffset(fit.LCL, fit.Row1, fit.StoreLCL)
-                    If fit.StoreUCL > 0 Then ExportHelpers.ApplyBandOffset(fit.UCL, fit.Row1, fit.StoreUCL)
+                    If fit.StoreLCL > 0 Then ExportHelpers.SetCellValue(fit.LCL, fit.Row1, fit.StoreLCL)
+                    If fit.StoreUCL > 0 Then ExportHelpers.SetCellValue(fit.UCL, fit.Row1, fit.StoreUCL)
                 End If
             Next
         End If

@@ -618,21 +618,21 @@ Partial Friend NotInheritable Class FitReportWriter2
 
                 If fit.StoreResid > 0 Then
                     '  Update the output matrix with ResidSng
-                    ExportHelpers.ApplyBandOffset(fit.ResidSng, fit.Row1, fit.StoreResid)
+                    ExportHelpers.SetCellValue(fit.ResidSng, fit.Row1, fit.StoreResid)
                 End If
                 If fit.StoreYhat > 0 Then
                     '  Update the output matrix with YYHat
-                    ExportHelpers.ApplyBandOffset(fit.YYHat, fit.Row1, fit.StoreYhat)
+                    ExportHelpers.SetCellValue(fit.YYHat, fit.Row1, fit.StoreYhat)
                 End If
                 '  Check to see if PI or CI has been requested.
 
                 If fit.StoreLCL > 0 Or fit.StoreUCL > 0 Then
                     '  Store LCL or UCL
                     If fit.StoreLCL > 0 Then
-                        ExportHelpers.ApplyBandOffset(fit.LCL, fit.Row1, fit.StoreLCL)
+                        ExportHelpers.SetCellValue(fit.LCL, fit.Row1, fit.StoreLCL)
                     End If
                     If fit.StoreUCL > 0 Then _
-                        ExportHelpers.ApplyBandOffset(fit.UCL, fit.Row1, fit.StoreUCL)
+                        ExportHelpers.SetCellValue(fit.UCL, fit.Row1, fit.StoreUCL)
                 End If
 
             Next fit.Row1

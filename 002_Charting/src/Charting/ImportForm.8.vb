@@ -155,7 +155,7 @@ Partial Friend NotInheritable Class ImportForm
                             If VLabel <> "" Then
                                 Dim iv As Integer
                                 iv = System.Array.IndexOf(ImportInfo.ImportVar, _columnCount + Num1)
-                                ExportHelpers.StoreValue(VLabel, RowsRead, iv)
+                                ExportHelpers.SetCellValue(VLabel, RowsRead, iv)
                             End If
                         End If
                     Next Num1

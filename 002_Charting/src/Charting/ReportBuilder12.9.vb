@@ -48,13 +48,13 @@ Partial Friend NotInheritable Class ReportBuilder12
             ' the model computed, not whatever the write-back may do to RealOption10.
             SeriesArray08(IntOption75) = RealOption10
 
-            If IntOption107 > 0 Then ExportHelpers.ApplyBandOffset(RealOption10, IntOption34, IntOption107)
+            If IntOption107 > 0 Then ExportHelpers.SetCellValue(RealOption10, IntOption34, IntOption107)
 
             ' -1.7E+308 marks a missing observed value. A residual is computed only when the value
             ' is present; otherwise the residual keeps the same marker and is not written back.
             If SeriesArray07(IntOption75) <> -1.7E+308 Then
                 SeriesArray09(IntOption75) = SeriesArray07(IntOption75) - RealOption10
-                If IntOption108 > 0 Then ExportHelpers.ApplyBandOffset(SeriesArray09(IntOption75), IntOption34, IntOption108)
+                If IntOption108 > 0 Then ExportHelpers.SetCellValue(SeriesArray09(IntOption75), IntOption34, IntOption108)
             Else
                 SeriesArray09(IntOption75) = -1.7E+308
             End If
@@ -73,7 +73,7 @@ Partial Friend NotInheritable Class ReportBuilder12
                         IntOption38 += 1
 
                         If IntOption38 <= IntOption84 Then
-                            ExportHelpers.ApplyBandOffset(SeriesArray25(IntOption104), IntOption34, IntArray04(IntOption38))
+                            ExportHelpers.SetCellValue(SeriesArray25(IntOption104), IntOption34, IntArray04(IntOption38))
                         End If
                     End If
                 Next

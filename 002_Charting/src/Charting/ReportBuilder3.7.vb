@@ -103,7 +103,7 @@ Partial Friend NotInheritable Class ReportBuilder3
 					' at HalfColumnCount + Index.
 					If Index <= HalfColumnCount Then
 						If ModelFlags(ModelIndex) = 1 Then
-							ExportHelpers.ApplyBandOffset(ResultMatrix(ModelIndex, Index), ModelIndex, _factorBuffer(Index).Var.VarNo)
+							ExportHelpers.SetCellValue(ResultMatrix(ModelIndex, Index), ModelIndex, _factorBuffer(Index).Var.VarNo)
 						Else
 							' Models not flagged valid get an empty cell instead of a value.
 							ExportHelpers.ApplyBandText("", ModelIndex, _factorBuffer(Index).Var.VarNo)
@@ -113,7 +113,7 @@ Partial Friend NotInheritable Class ReportBuilder3
 				For Index = 1 To _yStart
 					If Index <= HalfColumnCount Then
 						If ModelFlags(ModelIndex) = 1 Then
-							ExportHelpers.ApplyBandOffset(ResultMatrix(ModelIndex, Index + HalfColumnCount), ModelIndex, _factorSet(Index).Var.VarNo)
+							ExportHelpers.SetCellValue(ResultMatrix(ModelIndex, Index + HalfColumnCount), ModelIndex, _factorSet(Index).Var.VarNo)
 						Else
 							ExportHelpers.ApplyBandText("", ModelIndex, _factorSet(Index).Var.VarNo)
 						End If

@@ -84,18 +84,18 @@ Friend NotInheritable Partial Class ReportWriter
 
                     Select Case DistanceMethod
                         Case 0
-                            Call ExportHelpers.ApplyBandOffset(.DistanceEucl, .Row, RoundingMode)
+                            Call ExportHelpers.SetCellValue(.DistanceEucl, .Row, RoundingMode)
                         Case 1
                             ' Scaled by 100 only for the banding call; MinkowskiDistances keeps
                             ' the unscaled value.
                             Temp1 = 100 * .DistanceMink
-                            Call ExportHelpers.ApplyBandOffset(Temp1, .Row, RoundingMode)
+                            Call ExportHelpers.SetCellValue(Temp1, .Row, RoundingMode)
                         Case Else
                             If BaseValue > 0 Then
                                 ' Shown as a percentage of BaseValue. For example, BaseValue 10
                                 ' and distance 2 give 80.
                                 Temp1 = (BaseValue - .DistanceEucl) / BaseValue * 100
-                                Call ExportHelpers.ApplyBandOffset(Temp1, .Row, RoundingMode)
+                                Call ExportHelpers.SetCellValue(Temp1, .Row, RoundingMode)
                             End If
                     End Select
 
@@ -201,7 +201,7 @@ Friend NotInheritable Partial Class ReportWriter
         SumWeighted = 0
         For CurrentIndex = 1 To RecordCount
             If PrecisionA > 0 Then
-                ExportHelpers.ApplyBandOffset(Comparables(GroupOrder(CurrentIndex)).SalePriceAdj(AdjustmentSlots), Comparables(GroupOrder(CurrentIndex)).Row, PrecisionA)
+                ExportHelpers.SetCellValue(Comparables(GroupOrder(CurrentIndex)).SalePriceAdj(AdjustmentSlots), Comparables(GroupOrder(CurrentIndex)).Row, PrecisionA)
             End If
             'test for minimum absdolladj
             If Comparables(GroupOrder(CurrentIndex)).AbsDollarAdj < MinAbsDollarAdj Then
@@ -212,7 +212,7 @@ Friend NotInheritable Partial Class ReportWriter
             ' weighted estimate.
             If CurrentIndex <= IncludedCount Then
                 If PrecisionB > 0 Then
-                    ExportHelpers.ApplyBandOffset(Comparables(GroupOrder(CurrentIndex)).SalePriceAdj(AdjustmentSlots), Comparables(GroupOrder(CurrentIndex)).Row, PrecisionB)
+                    ExportHelpers.SetCellValue(Comparables(GroupOrder(CurrentIndex)).SalePriceAdj(AdjustmentSlots), Comparables(GroupOrder(CurrentIndex)).Row, PrecisionB)
                 End If
                 SummaryStats(3) = SummaryStats(3) + Comparables(GroupOrder(CurrentIndex)).SalePriceAdj(AdjustmentSlots)
                 'normalize and calc composite weights
@@ -243,7 +243,7 @@ Friend NotInheritable Partial Class ReportWriter
         End If
         If PrecisionSummary > 0 Then
             ' SummaryIndex picks which summary estimate is banded on the group's row.
-            ExportHelpers.ApplyBandOffset(SummaryStats(SummaryIndex + 1), Groups(ActiveLabelIndex).Row, PrecisionSummary)
+            ExportHelpers.SetCellValue(SummaryStats(SummaryIndex + 1), Groups(ActiveLabelIndex).Row, PrecisionSummary)
         End If
     End Sub
 

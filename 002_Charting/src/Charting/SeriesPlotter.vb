@@ -428,7 +428,7 @@ Namespace Charting
                 colLoop = 0
                 For innerLoop = -maxLag To maxLag
                     colLoop = colLoop + 1
-                    ExportHelpers.ApplyBandOffset(correlations(innerLoop + maxLag), colLoop, storageColumn)
+                    ExportHelpers.SetCellValue(correlations(innerLoop + maxLag), colLoop, storageColumn)
                 Next
             End If
         End Sub

@@ -81,10 +81,10 @@ Partial Friend NotInheritable Class ImportForm
                             ' keeps whatever it held before.
                             If CDbl(X) <> -1.7E+308 Then
                                 ValueNum = CDbl(X)
-                                ExportHelpers.CopyValueToGrid(ValueNum, Row, Col2)
+                                ExportHelpers.SetCellValue(ValueNum, Row, Col2)
                             End If
                         Else
-                            ExportHelpers.CopyValueToGrid(X, Row, Col2)
+                            ExportHelpers.SetCellValue(X, Row, Col2)
                         End If
                     End If
                 Next I
