@@ -1369,7 +1369,7 @@ Partial Public NotInheritable Class DescTables11
             minimum(j) = Math.Abs(-1.7E+308)
             maximum(j) = -1.7E+308
         Next
-        rowCount = Charting.ExportHelpers.GetRowCount()
+        rowCount = Charting.ExportHelpers.GetLastDataRow()
         varNos = New Integer(nVars) {}
         ' Variable numbers are looked up once here, outside the row loop.
         For j = 1 To nVars

@@ -83,7 +83,7 @@ Public NotInheritable Class OutlierTests
         '      A SINGLE GROUP FOR THE EXTREME STUDENTIZED DEVIATE TEST.
         '------------------------------------------------------------------------------------
 
-        allRows = ExportHelpers.AllRowsLength()
+        allRows = ExportHelpers.GetLastDataRow()
 
         ' The number of values to collect is the number of rows times the number of variables.
         Dim totalCount As Integer
@@ -157,7 +157,7 @@ Public NotInheritable Class OutlierTests
         '------------------------------------------------------------------------------------
         Dim value As Double
 
-        allRows = ExportHelpers.AllRowsLength()
+        allRows = ExportHelpers.GetLastDataRow()
 
         'The number to collect equals the allrowslength times the number of variables
         Dim totalCount As Integer
@@ -229,7 +229,7 @@ Public NotInheritable Class OutlierTests
 
         specialValues = New Object(1, maxSpecialValues) {}
 
-        allRows = ExportHelpers.AllRowsLength()
+        allRows = ExportHelpers.GetLastDataRow()
         outlierData.Values2 = New Double(allRows) {}
         groupOfObs = New Integer(allRows) {}
         groupCount = 0

@@ -140,7 +140,7 @@ Partial Public NotInheritable Class VarSelFrm
                 .Columns(Col - 1).Locked = True
             Next
 
-            MaxRows = ExportHelpers.NumGridRows()
+            MaxRows = ExportHelpers.GetLastDataRow()
             For J = 1 To MaxRows
                 ' Let's lay down a whole grid of numbers
                 ColLen = ExportHelpers.FindLastFilledRow(J, DefaultRowCount)

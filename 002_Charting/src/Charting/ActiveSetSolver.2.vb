@@ -218,7 +218,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
         ArgumentArray = New ValueModule.ValueType(ArgIndex) {}
         RowIndexes(ArgIndex) = ColumnIndex2
         ArgumentArray(ArgIndex).VarNo = ColumnIndex2
-        HeaderRows = ExportHelpers.GetRowCount()
+        HeaderRows = ExportHelpers.GetLastDataRow()
         ' Spacing becomes the largest last filled row over the input variable and every model
         ' variable.
         Spacing = ExportHelpers.FindLastFilledRow(ColumnIndex2, HeaderRows)

@@ -143,7 +143,7 @@ Namespace Charting
             Dim ix As Integer
 
             'First Set Max Row
-            MaxRows = ExportHelpers.GetMaxNumCases()
+            MaxRows = ExportHelpers.GetLastDataRow()
 
             Dim MemoryNeeded As Integer = MaxRows * NumYVars
 
@@ -276,7 +276,7 @@ Step_160:
             ReDim deltaValue(1, CountMaxX)
 
             ' First Set Max Row
-            MaxRows = ExportHelpers.GetMaxNumCases()
+            MaxRows = ExportHelpers.GetLastDataRow()
 
             ReDim predictedSums(MaxRows)
 

@@ -108,7 +108,7 @@ Namespace Charting
             ReDim GVarValueArray(NumLocalVars)
 
             'Determine number of rows in the database
-            NumDataRows = ExportHelpers.NumDatabaseRows()
+            NumDataRows = ExportHelpers.GetLastDataRow()
 
             'Initialize arrays and results table
             ReDim Y(NumDataRows)

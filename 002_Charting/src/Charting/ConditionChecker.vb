@@ -84,7 +84,7 @@ Partial Module ConditionChecker
                     ReDim .Context.EvalContexts(0).valueRecords(maxVars)
                     .Context.EvalContexts(0).capacity = 500
                     .Context.EvalContexts(0).status = 0
-                    .Context.EvalContexts(0).varNoMax = ExportHelpers.GetVarNoMax()
+                    .Context.EvalContexts(0).varNoMax = ExportHelpers.GetLastDataColumn()
                     .Context.EvalContexts(0).varNoEnd = .Context.EvalContexts(0).varNoMax
 
                     .Context.CalcStates(0).ErrorText = ""

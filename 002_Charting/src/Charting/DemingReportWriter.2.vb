@@ -7,7 +7,7 @@ Namespace Charting
             _firstRow = 1
 
             'determine the rows to process
-            _leftMargin = ExportHelpers.GetRowCount()
+            _leftMargin = ExportHelpers.GetLastDataRow()
             _bottomMargin = _leftMargin
 
             ' Variable arrays are used from index 1, and element 0 stays unused.

@@ -48,7 +48,7 @@ Namespace Charting
 						ThrottleCount = firstRow
 					End If
 					If lastRow = 0 Then
-						ThrottleWindow = ExportHelpers.GetRowCount()
+						ThrottleWindow = ExportHelpers.GetLastDataRow()
 						FillLevel = ThrottleWindow
 					Else
 						ThrottleWindow = lastRow
@@ -156,7 +156,7 @@ Namespace Charting
 					' This form always covers every row and ignores firstRow and lastRow.
 					If InStr(DefaultLabel, StringTable2.GetText(521961)) > 0 Then
 						ThrottleCount = 1
-						ThrottleWindow = ExportHelpers.GetRowCount()
+						ThrottleWindow = ExportHelpers.GetLastDataRow()
 						FillLevel = ThrottleWindow
 						WeightIndex = ThrottleWindow
 						ProcessAllRows()
@@ -190,7 +190,7 @@ Namespace Charting
 					' Any reference to a Kind 1 or 3 variable switches to whole-range evaluation.
 					If GroupCount = 1 Then
 						ThrottleCount = 1
-						ThrottleWindow = ExportHelpers.GetRowCount()
+						ThrottleWindow = ExportHelpers.GetLastDataRow()
 						FillLevel = ThrottleWindow
 						WeightIndex = ThrottleWindow
 						ParseVariableSpec()

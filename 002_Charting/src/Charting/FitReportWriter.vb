@@ -197,7 +197,7 @@ NotInheritable Partial Friend Class FitReportWriter
         d.Vt(1).VarNo = d.XVar
         d.Vt(2).VarNo = d.YVar
         'Calculate Number of Observations
-        Dim VarNo As Integer = ExportHelpers.GetRowCount()
+        Dim VarNo As Integer = ExportHelpers.GetLastDataRow()
         ' The count is the last filled row of either variable, so rows where only one of them has
         ' data are still counted.
         Dim Nobs As Integer = ExportHelpers.FindLastFilledRow(d.YVar, VarNo)

@@ -322,7 +322,7 @@ Namespace Charting
 
                 ' Check sample size
                 Dim RowDim As Integer
-                RowDim = ExportHelpers.GetRowDimension()
+                RowDim = ExportHelpers.GetLastDataRow()
                 ' Get # Observations from the Y variable
                 Dim MaxObs As Integer
                 ' The count starts from Y's last filled row. The loop then raises it to whichever

@@ -104,7 +104,7 @@ Namespace Charting
 
             ' NumObs is the largest last-filled row among Y and the listed variables, searched
             ' within Test rows. Y is listed again in Vt(2), which does not change the maximum.
-            Dim Test As Integer = ExportHelpers.GetRowCount()
+            Dim Test As Integer = ExportHelpers.GetLastDataRow()
             Dim NumObs As Integer = ExportHelpers.FindLastFilledRow(d.YVar, Test)
             For Nx As Integer = 1 To d.NumVars
                 Dim TestObs As Integer = ExportHelpers.FindLastFilledRow(d.Vt(Nx).VarNo, Test)

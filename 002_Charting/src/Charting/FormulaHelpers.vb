@@ -906,7 +906,7 @@ Restart:
             Dim rowCount As Integer
             Dim e As Integer
             Dim frm As BRAVATRO.GridForm = AppContext.ChartFormFactory.ActiveForm()
-            rowCount = ExportHelpers.GetRowCount()
+            rowCount = ExportHelpers.GetLastDataRow()
             If frm.TransformTable.Count > 0 Then
                 For e = 1 To frm.TransformTable.Count
                     MarkSelection(True, frm.TransformTable.Items(e), False)
@@ -934,7 +934,7 @@ Restart:
                 If frm.TransformTable.Items(rowIndex).Format = ImportSettings.ValueFormat.Valid Then
                     parser = New ExpressionParser()
                     ExportHelpers.ReadVarInfoField(ImportSettings.VariableField.Header2, frm.TransformTable.Items(rowIndex).VarCount, info)
-                    AppContext.ChartFormFactory.ActiveForm().DataSheet().ClearRange(0, frm.TransformTable.Items(rowIndex).VarCount - 1, ExportHelpers.GetRowCount(), 1, True)
+                    AppContext.ChartFormFactory.ActiveForm().DataSheet().ClearRange(0, frm.TransformTable.Items(rowIndex).VarCount - 1, ExportHelpers.GetLastDataRow(), 1, True)
                     parser.LoadVariables(frm.TransformTable.Items(rowIndex).VarCount, info.Transform, 0, 0, errorCount, False, False)
                     AppContext.ChartFormFactory.ActiveForm().DataSpread().ResumeLayout()
                     MarkSelection(False, frm.TransformTable.Items(rowIndex), True)
@@ -1061,7 +1061,7 @@ Restart:
             Dim changed As Boolean
             Dim r, x, y, k As Integer
             Dim frm As BRAVATRO.GridForm = AppContext.ChartFormFactory.ActiveForm()
-            rowCount = ExportHelpers.GetRowCount()
+            rowCount = ExportHelpers.GetLastDataRow()
             maxExtent = ExportHelpers.GetMaxUnlockedColumnExtent()
             savedFlag = AppContext.ChartFormFactory.ActiveForm().GrdFrmLoadedFlag
             ' GrdFrmLoadedFlag is cleared while rows change and restored to its earlier value at

@@ -15,7 +15,7 @@ Partial Friend NotInheritable Class GridBuilder
         ReDim _scores(MaxIndex)
         ReDim _groupSums(MaxIndex)
         ReDim LookupB(MaxIndex, _columnTotal)
-        _rowCount = ExportHelpers.GetRowCount()
+        _rowCount = ExportHelpers.GetLastDataRow()
         _firstRow = 1
         _lastRow = _rowCount
         ReDim _varValues(_totalVariables)

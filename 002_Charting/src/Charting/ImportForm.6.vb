@@ -111,7 +111,7 @@ Partial Friend NotInheritable Class ImportForm
 		Dim entries() As ImportSettings.RecordEntry
 		Dim rowValues() As Object
 
-		variableCount = ExportHelpers.GetVariableCount()
+		variableCount = ExportHelpers.GetLastDataColumn()
 
 		' Transforms of 12 characters or fewer return without assigning result.
 		If Len(transformText) <= 12 Then Exit Sub

@@ -347,7 +347,7 @@ Partial Module MetaPlotBuilder
         ReDim rowValues(ReportSettings.SortColumnIndex)
         ' NumStudies first holds the sheet's row count, which sizes the arrays. It is reset to the
         ' rows actually read at the end.
-        settings.NumStudies = ExportHelpers.GetRowCount()
+        settings.NumStudies = ExportHelpers.GetLastDataRow()
         If settings.NumStudies < 1 Then
             settings.ErrorMessage = StringTable2.GetText(1018606)
             Exit Sub

@@ -228,7 +228,7 @@ Module SpotProcessing
                             Err.Description = StringTable2.GetText(1021881)
                             Err.Raise(33000)
                         End If
-                        RegressionModule.PromptOnMismatch(ExportHelpers.CurrentColumnCount(), gApp.saveFactor.Var.VarNo, gApp.saveCount, result)
+                        RegressionModule.PromptOnMismatch(ExportHelpers.GetLastDataColumn(), gApp.saveFactor.Var.VarNo, gApp.saveCount, result)
                         If result > 0 Then
                             Err.Description = StringTable2.GetText(1021984)
                             Err.Raise(33000)
@@ -252,7 +252,7 @@ Module SpotProcessing
                         gApp.idFactor = factors(1).Clone()
                         result = 0
                         ' The ids take one column, hence the count of 1.
-                        RegressionModule.PromptOnMismatch(ExportHelpers.CurrentColumnCount(), gApp.idFactor.Var.VarNo, 1, result)
+                        RegressionModule.PromptOnMismatch(ExportHelpers.GetLastDataColumn(), gApp.idFactor.Var.VarNo, 1, result)
                         If result > 0 Then
                             Err.Description = StringTable2.GetText(1022330)
                             Err.Raise(33000)
@@ -621,7 +621,7 @@ Module SpotProcessing
                             Err.Description = StringTable2.GetText(1021881)
                             Err.Raise(33000)
                         End If
-                        RegressionModule.PromptOnMismatch(ExportHelpers.CurrentColumnCount(), gApp.saveFactor.Var.VarNo, gApp.saveCount, result)
+                        RegressionModule.PromptOnMismatch(ExportHelpers.GetLastDataColumn(), gApp.saveFactor.Var.VarNo, gApp.saveCount, result)
                         If result > 0 Then
                             Err.Description = StringTable2.GetText(1021984)
                             Err.Raise(33000)
@@ -639,7 +639,7 @@ Module SpotProcessing
                     If rc > 0 Then
                         gApp.idFactor = factors(1).Clone()
                         result = 0
-                        RegressionModule.PromptOnMismatch(ExportHelpers.CurrentColumnCount(), gApp.idFactor.Var.VarNo, 1, result)
+                        RegressionModule.PromptOnMismatch(ExportHelpers.GetLastDataColumn(), gApp.idFactor.Var.VarNo, 1, result)
                         If result > 0 Then
                             Err.Description = StringTable2.GetText(1022330)
                             Err.Raise(33000)

@@ -326,7 +326,7 @@ Namespace Charting
                 RichTextHelper.AppendNote(.RichTextBox_Notes, StringTable2.GetText(713487))
             End With
 
-            NumRows = ExportHelpers.GetRowCount()
+            NumRows = ExportHelpers.GetLastDataRow()
             ' Row is sized for every row in the data and trimmed to the rows kept at the end.
             ArrayHelper2.AllocateRows(NumRows, Row)
 

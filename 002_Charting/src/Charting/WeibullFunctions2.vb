@@ -27,7 +27,7 @@ Namespace Charting
 				RichTextHelper.AppendNote(.RichTextBox_Notes, StringTable2.GetText(713487))
 			End With
 
-			numObs = ExportHelpers.GetObservationCount()
+			numObs = ExportHelpers.GetLastDataRow()
 			ArrayHelper2.DimWeibullTable(numObs, rows)
 			groupUpper = 10
 			ReDim groupValues(groupUpper)
