@@ -295,7 +295,7 @@ Partial Public NotInheritable Class GridForm
             If ActivePane = ImportSettings.EditTarget.Grid Then
                 ' Grid text is converted to the column's kind, with the column number 1-based.
                 ' Variable-info edits keep the raw text.
-                cBefore = SpreadHelpers.ConvertValueByKind(Context_FormulaCombo.Text, ExportHelpers.GetColumnKind(Sh.ActiveColumnIndex + 1))
+                cBefore = SpreadHelpers.ConvertValueByKind(Context_FormulaCombo.Text, ExportHelpers.GetVarType(Sh.ActiveColumnIndex + 1))
             Else
                 cBefore = Context_FormulaCombo.Text
             End If

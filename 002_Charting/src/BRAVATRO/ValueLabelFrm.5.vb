@@ -100,7 +100,7 @@ Partial Public NotInheritable Class ValueLabelFrm
 		' Variables are read 1-based, up to SortColumnIndex.
 		For I = 1 To ReportSettings.SortColumnIndex
 			ExportHelpers.ReadVarInfoField(ImportSettings.VariableField.Row2, I, Vi)
-			Vi.ValueLabel = CStr(ExportHelpers.Get_Value_Label(ImportSettings.VariableField.Row2, I))
+			Vi.ValueLabel = CStr(ExportHelpers.GetFieldValue(ImportSettings.VariableField.Row2, I))
 			' InStr is only a rough filter. A match needs the 5-character prefix, one trailing
 			' character stripped and a case-insensitive equal name.
 			If Not (InStr(Vi.ValueLabel, Name1) = 0) Then

@@ -154,7 +154,7 @@ Partial Public NotInheritable Class VarSelFrm
     Private Sub ApplyColumnType(ByVal CurrCol As Integer)
         Dim cellLabel As String = CStr(ExportHelpers.GetFieldValue(ImportSettings.VariableField.Format2, CurrCol))
         ' Kinds other than these three keep the sheet's default cell type and editor.
-        Select Case ExportHelpers.VariableTypeFromCol(CurrCol)
+        Select Case ExportHelpers.GetVarType(CurrCol)
             Case ValueModule.DataKind.Ascending2
                 Dim CellType As New ValueModule.ComboCellType(cellLabel, CurrCol)
                 tdata_Sheet1.Columns(CurrCol - 1).CellType = CellType

@@ -384,7 +384,7 @@ Namespace Charting
                     If oFilter.Conditions(iStart).ConditionType = ImportSettings.ConditionKind.None2 Then
                         lHasValueFilters = True
                     Else
-                        iEnd = ExportHelpers.GetColumnNumber(oFilter.Conditions(iStart).VarName)
+                        iEnd = ExportHelpers.FindVariableIndex(oFilter.Conditions(iStart).VarName)
                         ' Columns that GetColumnNumber cannot resolve, giving 0 or less, are
                         ' ignored. Conditions that are not complete never get this far.
                         If iEnd > 0 Then

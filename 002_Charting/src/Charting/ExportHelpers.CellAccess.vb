@@ -11,5 +11,10 @@ Partial Module ExportHelpers
         Return sheet.GetValue(row - 1, column - 1)
     End Function
 
+    ''' <summary>True when the text reads as a date (or a time).</summary>
+    Public Function IsDateText(ByVal text As Object) As Boolean
+        Return IsDate(text)
+    End Function
+
 End Module
 End Namespace

@@ -18,7 +18,7 @@ Partial Friend NotInheritable Class ImportForm
                 enC = stC + .Models.Selection(i - 1).ColumnCount - 1
                 For j As Integer = stC To enC
                     ' Each column's type comes from the text stored in its Tag.
-                    ConfigureColumn(j + 1, r, ExportHelpers.ParseColumnType(CStr(.Columns(j).Tag)), True)
+                    ConfigureColumn(j + 1, r, ExportHelpers.GetFieldType(CStr(.Columns(j).Tag)), True)
                 Next
             Next
         End With

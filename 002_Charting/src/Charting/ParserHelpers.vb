@@ -248,7 +248,7 @@ Module ParserHelpers
             For index = 1 To factorCount
                 factors(index).Var.VarNo = varNumbers(index)
                 factors(index).VarName = ExportHelpers.BuildLabel(0, 0, 0, factors(index).Var.VarNo)
-                factors(index).VarLabel = ExportHelpers.FV_Label(factors(index).Var.VarNo)
+                factors(index).VarLabel = ExportHelpers.GetVariableLabel(factors(index).Var.VarNo)
                 factors(index).C_Type = types(index)
                 If (Len(references(index)) = 0) Then
                     factors(index).RefFlag = 0

@@ -774,7 +774,7 @@ Module TableLayout
             zc += 1
             With factors(zc)
                 .Var.VarNo = TextVars(r)
-                .Var.Format = ExportHelpers.GetFormat(TextVars(r))
+                .Var.Format = ExportHelpers.GetVariableFormat(TextVars(r))
                 .inputtype = 0
                 .DecimalPlaces = zDecimals
                 .Var.InternalType = BRAVATRO.Enums._InternalType.Text
@@ -787,7 +787,7 @@ Module TableLayout
             zc += 1
             With factors(zc)
                 .Var.VarNo = NumVars(r)
-                .Var.Format = ExportHelpers.GetFormat(NumVars(r))
+                .Var.Format = ExportHelpers.GetVariableFormat(NumVars(r))
                 .inputtype = 1
                 .DecimalPlaces = zDecimals
                 ' Middle variables get the upper limits. Table variables get the interval count,
@@ -802,7 +802,7 @@ Module TableLayout
             zc += 1
             With factors(zc)
                 .Var.VarNo = NumVars(r)
-                .Var.Format = ExportHelpers.GetFormat(NumVars(r))
+                .Var.Format = ExportHelpers.GetVariableFormat(NumVars(r))
                 .inputtype = 2
                 .DecimalPlaces = zDecimals
                 .NumIntervals = zIntervals
@@ -816,7 +816,7 @@ Module TableLayout
         ' list. ParseValueOrder then runs again, this time with the missing values in place.
         For zc = 1 To breakParm.NumYVars
             With factors(zc)
-                .Var.Format = ExportHelpers.GetFormat(.Var.VarNo)
+                .Var.Format = ExportHelpers.GetVariableFormat(.Var.VarNo)
                 .VarName = ExportHelpers.BuildLabel(0, 0, 0, .Var.VarNo)
                 .VarLabel = ExportHelpers.GetVariableLabel(.Var.VarNo)
                 If numMissing > 0 Then
