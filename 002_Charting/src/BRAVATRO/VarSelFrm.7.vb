@@ -215,7 +215,7 @@ cleanup:
         ' Returns the text shown for a variable in the current mode.
         Select Case CurrentFilterMode
             Case ImportSettings.VariableField.ColumnHeader2
-                Return ExportHelpers.GetColumnName(indx)
+                Return ExportHelpers.GetVariableLabel(indx)
             Case ImportSettings.VariableField.Header2
                 Dim s As String
                 s = AppHelpers.TruncateText(CStr(ExportHelpers.GetFieldValue(ImportSettings.VariableField.Header2, indx)), 30)

@@ -78,7 +78,7 @@ Partial Module RegressionModule
             If ConditionChecker.TryAdvance(Ir) Then
                 ab.Factors(1).Var.Row = Ir
                 With Mfjo(0)
-                    .FileIn = ExportHelpers.GetCellText(ab.Factors(1).Var)
+                    .FileIn = ExportHelpers.GetRowValue(ab.Factors(1).Var)
                 End With
                 If Len(Mfjo(0).FileIn) > 0 Then
                     If FileHelpers.OpenInputFile(Mfjo(0).FileIn) <> 0 Then

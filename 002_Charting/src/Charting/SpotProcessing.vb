@@ -53,7 +53,7 @@ Module SpotProcessing
                 ' Row 1 of the map-file variable is read as text to get the file name.
                 gApp.mapFactors(1).Var.Row = 1
                 gApp.mapFactors(1).Var.InternalType = _InternalType.Text
-                ma(0).FileIn = ExportHelpers.GetVarAsString(gApp.mapFactors(1).Var)
+                ma(0).FileIn = ExportHelpers.GetRowValue(gApp.mapFactors(1).Var)
                 If Len(ma(0).FileIn) > 0 Then
                     If FileHelpers.FileExists(ma(0).FileIn) Then
                         Dim errflag As Integer
@@ -480,7 +480,7 @@ Module SpotProcessing
                 Dim ma(0) As MicroarrayFiles.MAFileType
                 gApp.mapFactors(1).Var.Row = 1
                 gApp.mapFactors(1).Var.InternalType = _InternalType.Text
-                ma(0).FileIn = ExportHelpers.GetVarAsString(gApp.mapFactors(1).Var)
+                ma(0).FileIn = ExportHelpers.GetRowValue(gApp.mapFactors(1).Var)
                 If Len(ma(0).FileIn) > 0 Then
                     If FileHelpers.FileExists(ma(0).FileIn) Then
                         Dim errflag As Integer
