@@ -140,21 +140,21 @@ Partial Public NotInheritable Class VarSelFrm
                 .Columns(Col - 1).Locked = True
             Next
 
-            MaxRows = ExportHelpers.NumGridRows()
+            MaxRows = ExportHelpers.GetLastDataRow()
             For J = 1 To MaxRows
                 ' Let's lay down a whole grid of numbers
                 ColLen = ExportHelpers.FindLastFilledRow(J, DefaultRowCount)
                 For CurRow = 1 To ColLen
-                    .SetValue(CurRow - 1, J - 1, ExportHelpers.GetCellVal(AppContext.ChartFormFactory.CurrCItems.ECData, CurRow, J))
+                    .SetValue(CurRow - 1, J - 1, ExportHelpers.GetCellValue(AppContext.ChartFormFactory.CurrCItems.ECData, CurRow, J))
                 Next
             Next
         End With
     End Sub
 
     Private Sub ApplyColumnType(ByVal CurrCol As Integer)
-        Dim cellLabel As String = CStr(ExportHelpers.GetVariableInfo(ImportSettings.VariableField.Format2, CurrCol))
+        Dim cellLabel As String = CStr(ExportHelpers.GetFieldValue(ImportSettings.VariableField.Format2, CurrCol))
         ' Kinds other than these three keep the sheet's default cell type and editor.
-        Select Case ExportHelpers.VariableTypeFromCol(CurrCol)
+        Select Case ExportHelpers.GetVarType(CurrCol)
             Case ValueModule.DataKind.Ascending2
                 Dim CellType As New ValueModule.ComboCellType(cellLabel, CurrCol)
                 tdata_Sheet1.Columns(CurrCol - 1).CellType = CellType

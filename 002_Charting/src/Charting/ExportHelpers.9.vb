@@ -20,8 +20,8 @@ Partial Friend Module ExportHelpers
 
         ' The format is read before the Select so the combo and check cell types are built from
         ' the column's own stored format.
-        FormatD = CStr(GetVarInfo(ImportSettings.VariableField.Format2, C))
-        DType = DisplayType(C)
+        FormatD = CStr(GetFieldValue(ImportSettings.VariableField.Format2, C))
+        DType = GetVarType(C)
         Select Case DType
             Case ValueModule.DataKind.Ascending2
                 MCellType = New ValueModule.ComboCellType(FormatD, C)
@@ -71,6 +71,28 @@ Partial Friend Module ExportHelpers
             Next
         End If
         Return foundRow
+    End Function
+
+    ''' <summary>The last row (1-based) of the data sheet that holds data; 0 when it is empty.</summary>
+    Public Function GetLastDataRow() As Integer
+        Return Charting.AppContext.ActiveForm.ActiveForm().DataSheet.NonEmptyRowCount
+    End Function
+
+    ''' <summary>The last column (1-based) of the data sheet that holds data; 0 when it is empty.</summary>
+    Public Function GetLastDataColumn() As Integer
+        Return Charting.AppContext.ActiveForm.ActiveForm().DataSheet.NonEmptyColumnCount
+    End Function
+
+    ''' <summary>
+    ''' The last row (1-based) of column col (1-based) of the sheet whose cell holds a value; 0 when
+    ''' the column is empty.
+    ''' </summary>
+    Public Function LastDataRow(ByVal sheet As FarPoint.Win.Spread.SheetView, ByVal col As Integer) As Integer
+        Dim row As Integer
+        For row = sheet.NonEmptyRowCount To 1 Step -1
+            If GetCellValue(sheet, row, col) IsNot Nothing Then Return row
+        Next row
+        Return 0
     End Function
 
     ''' <summary>
@@ -242,7 +264,7 @@ Partial Friend Module ExportHelpers
                     End If
                 Next
             Else
-                If ToDataKind(CStr(fpSheet.Columns(col - 1).Tag)) = ValueModule.DataKind.Ascending2 Then
+                If GetFieldType(CStr(fpSheet.Columns(col - 1).Tag)) = ValueModule.DataKind.Ascending2 Then
                     CellType = ResourceStrings.GetString(267715)
                 Else
                     CellType = ResourceStrings.GetString(171782)
