@@ -27,6 +27,7 @@ Partial Module Network
     ''' regression (LRB), two proportions (P2B) or two means (T2B).
     ''' </summary>
     Public Structure BootType
+        Implements ICloneable
         Public Active As Integer
         Public Nb As Integer
         Public j As Integer
@@ -44,8 +45,25 @@ Partial Module Network
         Public NXVals As Integer
         Public XVals() As Double
         Public LRB As StatisticalRecords.LRBootType
+        Public MRB As StatisticalRecords.MRBootType
         Public P2B As P2BootType
         Public T2B As T2BootType
+
+        Public Function Clone() As Object Implements ICloneable.Clone
+            Dim copy As BootType = DirectCast(MemberwiseClone(), BootType)
+            If Alpha IsNot Nothing Then copy.Alpha = DirectCast(Alpha.Clone(), Double())
+            If Beta IsNot Nothing Then copy.Beta = DirectCast(Beta.Clone(), Double())
+            If XVals IsNot Nothing Then copy.XVals = DirectCast(XVals.Clone(), Double())
+            copy.LRB = CType(LRB.Clone(), StatisticalRecords.LRBootType)
+            copy.MRB = CType(MRB.Clone(), StatisticalRecords.MRBootType)
+            copy.P2B.D = CType(P2B.D.Clone(), StatisticalRecords.BootDetailType)
+            copy.P2B.O = CType(P2B.O.Clone(), StatisticalRecords.BootDetailType)
+            copy.P2B.r = CType(P2B.r.Clone(), StatisticalRecords.BootDetailType)
+            copy.T2B.M1 = CType(T2B.M1.Clone(), StatisticalRecords.BootDetailType)
+            copy.T2B.M2 = CType(T2B.M2.Clone(), StatisticalRecords.BootDetailType)
+            copy.T2B.Diff = CType(T2B.Diff.Clone(), StatisticalRecords.BootDetailType)
+            Return copy
+        End Function
     End Structure
 
     ''' <summary>
