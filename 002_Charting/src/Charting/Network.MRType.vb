@@ -148,6 +148,7 @@ Partial Module Network
         Public IR(,) As Integer
         Public IC(,) As Integer
         Public Status() As Integer
+        Public PD() As StatisticalRecords.PoisSSDetType
         Public MC As Integer
         Public MCY As Integer
         Public MaxRIndex As Integer
@@ -201,6 +202,7 @@ Partial Module Network
             If IR IsNot Nothing Then copy.IR = DirectCast(IR.Clone(), Integer(,))
             If IC IsNot Nothing Then copy.IC = DirectCast(IC.Clone(), Integer(,))
             If Status IsNot Nothing Then copy.Status = DirectCast(Status.Clone(), Integer())
+            If PD IsNot Nothing Then copy.PD = DirectCast(PD.Clone(), StatisticalRecords.PoisSSDetType())
             CloneRecords(copy)
             Return copy
         End Function
