@@ -1,0 +1,71 @@
+Namespace Charting
+Partial Module ChartStructures
+
+    ''' <summary>Sums and fitted lines of one group's regression (filled by the plot routines, fitted by ChartHelpers).</summary>
+    Public Structure RegressionData
+        Public Who As Integer
+        Public Count As Integer
+        Public N1 As Double
+        Public N2 As Double
+        Public SX As Double
+        Public SY As Double
+        Public SXX As Double
+        Public SYY As Double
+        Public SXY As Double
+        Public CorSum As Double
+        Public XXCorSum As Double
+        Public XYCorSum As Double
+        Public CentroidX As Double
+        Public CentroidY As Double
+        Public IsCentroidSet As Boolean
+        Public R2 As Double
+        Public Slope As Double
+        Public Intercept As Double
+        Public SlopeYX As Double
+        Public InterceptYX As Double
+        Public SlopeOrtho As Double
+        Public InterceptOrtho As Double
+        Public SlopeRobustM As Double
+        Public InterceptRobustM As Double
+        Public SlopeRobustQ As Double
+        Public InterceptRobustQ As Double
+    End Structure
+
+    ''' <summary>The points of one bin used by the geometric trend-line modes.</summary>
+    Public Structure BinAxisPoints
+        Public InPt As System.Drawing.PointF
+        Public OutPt As System.Drawing.PointF
+        Public XPt1 As System.Drawing.PointF
+        Public XPt2 As System.Drawing.PointF
+        Public XPt3 As System.Drawing.PointF
+        Public XPt4 As System.Drawing.PointF
+    End Structure
+
+    Public Structure BinCounter
+        Public N As Integer
+        Public CurrentY As Integer
+        Public Ax() As BinAxisPoints
+    End Structure
+
+    ''' <summary>Input range and computed ticks of one axis scale.</summary>
+    Public Structure MetaRefNumbersType
+        Public S As String
+        Public InMin As Double
+        Public InMax As Double
+        Public OutMin As Double
+        Public OutMax As Double
+        Public Range As Double
+        Public RangeRatio As Double
+        Public Interval As Double
+        Public Base As Double
+        Public Decimals As Integer
+        Public DecimalsIn As Integer
+        Public MinMaxFixed As Integer
+        Public TargetTicks As Integer
+        Public NumTicks As Integer
+        Public NumActiveTicks As Integer
+        Public X() As Double
+    End Structure
+
+End Module
+End Namespace
