@@ -377,7 +377,7 @@ Partial Module ChartStructures
                 .Ref.MinRefPtStr = ""
                 .Ref.Label.Erase_TextLineStructure(1, "")
                 .Ref.Label.ResetLayout(4)
-                .Ref.Format.Erase_AxisFormatStructure(0)
+                .Ref.Format.ResetDefaults(0)
                 .Ref.Characters = 8
                 .Ref.NumRefs = 0
                 ' NumRefs = 0 still leaves one slot at index 0, and the next two lines clear it.
@@ -417,7 +417,7 @@ Partial Module ChartStructures
                 .Ref.MinRefPtStr = ""
                 .Ref.Label.Erase_TextLineStructure(1, "")
                 .Ref.Label.ResetLayout(12)
-                .Ref.Format.Erase_AxisFormatStructure(0)
+                .Ref.Format.ResetDefaults(0)
                 .Ref.Characters = 8
                 .Ref.NumRefs = 0
                 ReDim .Ref.RefValue(.Ref.NumRefs)

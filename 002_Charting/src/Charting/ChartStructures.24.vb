@@ -715,6 +715,15 @@ Namespace Charting
 
             End Sub
 
+            ''' <summary>
+            ''' A symbol of the given shape with border NewColor and a solid fill of FillColor.
+            ''' </summary>
+            Friend Sub InitializeShape(ByVal Symbol As Integer, ByVal NewColor As Color, ByVal FillColor As Color)
+                Dim NewFill As FillStructure
+                NewFill.Initialize(FillColor)
+                Initialize(Symbol, NewColor, NewFill)
+            End Sub
+
         End Structure
 #End Region 'Structures_Frames
 

@@ -31,9 +31,9 @@ Module Tolerances
         Public Precedence As Integer
     End Structure
 
-    ''' <summary>The size of each group kind.</summary>
+    ''' <summary>The default fill color of each group, by group index.</summary>
     Public Class GroupSizeTableType
-        Public Sizes() As Integer
+        Public Sizes() As Color
     End Class
 
     ''' <summary>A variable of a formula: its name and its number of values.</summary>
