@@ -49,7 +49,7 @@ Partial Module ChartStructures
 		''' Reads the fields in the order Serialize writes them: Version, BrushType, GradientType,
 		''' Angle, Center, SolidColor and the gradient's own string last. A string with fewer fields
 		''' gives a solid white fill. Parse, ParseText, LoadFromString, assignFromInputString,
-		''' Char2Object and SetValues with a string are the same reading.
+		''' Char2Object, Set_Fill and SetValues with a string are the same reading.
 		''' </summary>
 		Friend Sub Deserialize(ByVal d As String)
 			Dim e() As String
@@ -73,6 +73,10 @@ Partial Module ChartStructures
 			g = g + 1 : SolidColor = Color.FromArgb(CInt(ColorConversion.ToDouble2(e(g))))
 			g = g + 1 : Gradient.Deserialize(e(g))
 			Initialized = True
+		End Sub
+
+		Friend Sub Set_Fill(ByVal d As String)
+			Deserialize(d)
 		End Sub
 
 		Friend Sub Parse(ByVal d As String)

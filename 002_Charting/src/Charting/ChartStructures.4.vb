@@ -274,6 +274,15 @@ Partial Module ChartStructures
 
       End Sub
 
+      ''' <summary>
+      ''' The five fields joined with BrushDelimiter in the order Parse reads them.
+      ''' </summary>
+      Friend Function GetValues() As String
+         Dim D As String = ReportSettings.BrushDelimiter
+         Return Version.ToString & D & Brush.ToString & D & Color.ToString & D & ColorX.ToArgb.ToString & D & Pattern.ToString
+      End Function
+
+
 #End Region
 
 

@@ -456,6 +456,25 @@ Partial Module ChartStructures
         Public ItemCount As Integer
         Public Fills() As ChartStructures.FillStructure
 
+        ''' <summary>One solid fill per group (indices 0 to GroupTypeCount) in the group's default color.</summary>
+        Friend Sub SetDefaultFills()
+            Me.Version3 = 0
+            Me.ItemCount = Tolerances.GroupTypeCount
+            ReDim Me.Fills(Me.ItemCount)
+            For I As Integer = 0 To Me.ItemCount
+                Me.Fills(I).Initialize(Tolerances.GroupSizeTable.Sizes(I))
+            Next
+        End Sub
+
+        ''' <summary>Writes the count and then each fill under the keys LoadDefault reads.</summary>
+        Friend Sub SaveFills()
+            DpiScaler.WriteSetting(DpiScaler.ConfigScope.Standard, ResourceStrings.GetString(533709), ResourceStrings.GetString(513502), Me.ItemCount.ToString, True)
+            For I As Integer = 0 To Me.ItemCount
+                DpiScaler.WriteSetting(DpiScaler.ConfigScope.Standard, ResourceStrings.GetString(533709), ResourceStrings.GetString(8480) & Trim(CStr(I)), Me.Fills(I).Serialize, True)
+            Next
+        End Sub
+
+
         ''' <summary>
         ''' When the stored count equals the fallback value, defaults are built and SaveFills is
         ''' called. Otherwise Count + 1 fills are loaded, one per key made from the prefix and the

@@ -155,6 +155,24 @@ Partial Module ChartStructures
                 Next j
             End If
         End Sub
+        ''' <summary>
+        ''' One solid line of width 1 per group (indices 0 to GroupTypeCount), each in the group's
+        ''' default color.
+        ''' </summary>
+        Friend Sub LoadDefaultLines()
+            Version4 = 0
+            Count3 = Tolerances.GroupTypeCount
+            ReDim Lines(Count3)
+            For i As Integer = 0 To Count3
+                Lines(i).Initialize(0, 0, 0, 1, Tolerances.GroupSizeTable.Sizes(i))
+            Next i
+        End Sub
+
+        ''' <summary>The alternate list starts from the same per-group lines.</summary>
+        Friend Sub LoadDefaultAltLines()
+            LoadDefaultLines()
+        End Sub
+
         Friend Sub SaveLines()
             Dim i As Integer, oldCursor As Cursor = Cursor.Current, countText As String
             Cursor.Current = Cursors.WaitCursor

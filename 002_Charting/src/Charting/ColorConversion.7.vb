@@ -353,5 +353,28 @@ Partial Module ColorConversion
         End With
     End Sub
 
+    ''' <summary>Stores one symbol under section/key in its serialized form.</summary>
+    Public Sub SaveSymbol(ByVal section As String, ByVal key As String, ByVal symbol As ChartStructures.SymbolStructure)
+        DpiScaler.WriteSetting(DpiScaler.ConfigScope.Standard, section, key, symbol.SerializeToString, True)
+    End Sub
+
+    ''' <summary>Reads one stored symbol; a missing entry leaves the parser's default symbol.</summary>
+    Public Sub ReadSymbol(ByVal section As String, ByVal key As String, ByRef symbol As ChartStructures.SymbolStructure)
+        symbol.ParseFromString(DpiScaler.ReadSetting(DpiScaler.ConfigScope.Standard, section, key, "", 2000))
+    End Sub
+
+    ''' <summary>Stores one line under section/key in its serialized form.</summary>
+    Public Sub SaveLine(ByVal section As String, ByVal key As String, ByVal line As ChartStructures.LineStructure)
+        DpiScaler.WriteSetting(DpiScaler.ConfigScope.Standard, section, key, line.Serialize, True)
+    End Sub
+
+    Public Sub LoadLine(ByVal section As String, ByVal key As String, ByRef line As ChartStructures.LineStructure)
+        line.Deserialize(DpiScaler.ReadSetting(DpiScaler.ConfigScope.Standard, section, key, "", 2000))
+    End Sub
+
+    Public Sub LoadFill(ByVal section As String, ByVal key As String, ByRef fill As ChartStructures.FillStructure)
+        fill.Deserialize(DpiScaler.ReadSetting(DpiScaler.ConfigScope.Standard, section, key, "", 2000))
+    End Sub
+
 End Module
 End Namespace
