@@ -6,6 +6,14 @@ Partial Module ChartStructures
     Partial Structure LegendPieLabelType
         Implements ICloneable
 
+        ''' <summary>
+        ''' Resets to the default layout Deserialize builds from empty text, with the entry count
+        ''' (3) the chart reads its label sets with.
+        ''' </summary>
+        Friend Sub Erase_LegendPieLabelType()
+            Deserialize(3, "")
+        End Sub
+
         Friend Sub Deserialize(ByVal entryCount As Integer, ByVal settingsText As String)
             ' The reads below index well past element 0, so they rely on ParseFields filling VNs
             ' beyond this single starting element.

@@ -610,6 +610,27 @@ Partial Module ChartStructures
         Public Max As Double()
         Public Min As Double()
 
+        ''' <summary>
+        ''' Gives every per-axis array its four entries (axes 0 to 3) and the values Parse uses for
+        ''' a short record: all zero, with iExtendActive on for each axis.
+        ''' </summary>
+        Friend Sub Initialize()
+            Version = 0
+            ReDim AxisLoc(3), iAxisActive(3), AxisLineLoc(3), AxisLabelLoc(3), AxisExactLoc(3)
+            ReDim Title1(3), Title2(3), iPlot(3), iExtend(3), iExtendActive(3), ShowAxis(3)
+            ReDim Intercept(3), Slope(3), Max(3), Min(3)
+            For i As Integer = 0 To 3
+                iExtendActive(i) = 1
+            Next i
+            iX = 0 : iY = 0
+            HiHort = 0 : HiVert = 0 : LoHort = 0 : LoVert = 0
+            HiGrp = 0 : LoGrp = 0 : HiNum = 0 : LoNum = 0
+            Rotated = False : HortDirection = 0 : VertDirection = 0
+            Bottom = 0 : LegendTop = 0 : LegendLeft = 0 : LegendLength = 0 : Placement = 0 : RightEdge = 0
+            ShowLegend = 0
+            TitleTop2 = 0 : TitleBottom1 = 0 : TitleBottom2 = 0 : TitleLeft1 = 0 : TitleLeft2 = 0 : TitleRight1 = 0 : TitleRight2 = 0
+        End Sub
+
         Friend Function Clone() As Object Implements ICloneable.Clone
             Dim x As New MetaType
 

@@ -52,13 +52,13 @@ Partial Module ChartStructures
             ' 1 with horizontal ones.
             ReDim GridLine1(1)
             ReDim GridLine2(1)
-            Legend.Erase_LegendType()
+            Legend.Initialize()
             LegendLabelsOut.Erase_LegendPieLabelType()
             LegendLabelsValues.Erase_LegendPieLabelType()
             LegendLabelsPercents.Erase_LegendPieLabelType()
             Labs.Erase_TitlesStructure()
             ChartSymbolHelper.Erase_PiePlotDataType(PD)
-            Meta.Erase_MetaType()
+            Meta.Initialize()
             Ex.Version = 0                          'Special Max/Min Range Structure (All variables Real)
             Ex.NumGroups = 5
             Ex.NumPointsPerGroup = 1

@@ -19,6 +19,14 @@ Partial Module ChartStructures
         End Sub
 
         ''' <summary>
+        ''' The standard defaults, built as for a string too short to read, with four entries in the
+        ''' entry order (0 to 3) as most callers give.
+        ''' </summary>
+        Friend Sub Initialize()
+            Initialize(3, "")
+        End Sub
+
+        ''' <summary>
         ''' NumEntryOrder and UBGLab only matter when the string is too short. Otherwise every count
         ''' comes from the string itself. Fields are read strictly by position, so the order below
         ''' has to match whatever writes the string.

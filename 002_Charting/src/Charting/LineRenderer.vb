@@ -281,5 +281,27 @@ Partial Module LineRenderer
 
     End Sub
 
+    ''' <summary>
+    ''' Resets a single line: inactive, one solid line of width 1 in the given direction and color,
+    ''' no line ends, and every option and position at zero.
+    ''' </summary>
+    Public Sub Erase_Line(ByVal direction As _LineDirection, ByVal color As System.Drawing.Color, ByRef line As ChartStructures.LineType)
+        line.Version = 0
+        line.Active = 0
+        line.Line.Initialize(_ObjectNumType.One, direction, 1, color)
+        line.LineAddEnds.Erase_LineAddEndsType(0)
+        line.Option1 = 0
+        line.Option2 = 0
+        line.Option3 = 0
+        line.Alpha = 0
+        line.ID = 0
+        line.NumCalcs = 0
+        line.Length = 0
+        line.X0 = 0
+        line.X1 = 0
+        line.Y0 = 0
+        line.Y1 = 0
+    End Sub
+
 End Module
 End Namespace
