@@ -281,7 +281,7 @@ Namespace Charting
                     ' Each group starts with an empty value and its own copy of the template, so
                     ' changing one group leaves the template intact.
                     Value(G) = ""
-                    Group(G) = CType(Tolerances.GroupTemplates.Items2(G).Clone, SymbolStructure)
+                    Group(G) = CType(Tolerances.GroupTemplates.Symbols2(G).Clone, SymbolStructure)
                 Next G
 
                 '------------------------------------------------------------
@@ -343,7 +343,7 @@ Namespace Charting
 
                 For G = 0 To NumGroups
                     Value(G) = ""
-                    Group(G) = CType(Tolerances.AltGroupTemplates.Items2(G).Clone, SymbolStructure)
+                    Group(G) = CType(Tolerances.AltGroupTemplates.Symbols2(G).Clone, SymbolStructure)
                 Next G
 
                 '------------------------------------------------------------

@@ -236,3 +236,14 @@ Partial Module ChartStructures
     End Structure
 End Module
 End Namespace
+
+Namespace Charting
+Partial Module Tolerances
+    ''' <summary>The shared default symbol, fill and line lists that new chart groups copy.</summary>
+    Public GroupTemplates As ChartStructures.SymbolList
+    Public AltGroupTemplates As ChartStructures.SymbolList
+    Public FillLists As ChartStructures.FillStyleList
+    Public GroupChangeLines As ChartStructures.LineStructure2
+    Public GroupMarkers As ChartStructures.LineStructure2
+End Module
+End Namespace
