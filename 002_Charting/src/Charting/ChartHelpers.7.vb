@@ -502,5 +502,16 @@ Partial Module ChartHelpers
     End Sub
 
 
+    ''' <summary>
+    ''' Gives Axis the slots 0 to upperIndex, each reset to the defaults AxisParmsType builds from
+    ''' empty text.
+    ''' </summary>
+    Public Sub InitializeAxes(ByVal upperIndex As Integer, ByRef Axis() As ChartStructures.AxisParmsType)
+        ReDim Axis(upperIndex)
+        For i As Integer = 0 To upperIndex
+            Axis(i).ParseFromString("")
+        Next i
+    End Sub
+
 End Module
 End Namespace

@@ -47,7 +47,7 @@ Partial Module ChartStructures
         Sub SetDefaults()
             ' Code below indexes Axis(0) through Axis(3), so this call has to leave at least four
             ' entries.
-            ChartHelpers.ReDimAxis(3, Axis)
+            ChartHelpers.InitializeAxes(3, Axis)
             ' Bound 1 gives slots 0 and 1. Both are filled further down, 0 with vertical lines and
             ' 1 with horizontal ones.
             ReDim GridLine1(1)

@@ -179,3 +179,23 @@ Partial Module ChartStructures
 
 End Module
 End Namespace
+
+Namespace Charting
+Module ValueGroupDefaults
+    ''' <summary>
+    ''' Resets a value group list to groups 0 to numGroups, all of valueType, with firstValue in
+    ''' group 0 and otherValue in every other group.
+    ''' </summary>
+    Friend Sub Erase_ValueGroupsStructure(ByVal valueType As Integer, ByVal numGroups As Integer, ByVal firstValue As Integer, ByVal otherValue As Integer, ByRef groups As ChartStructures.ValueGroupsStructure)
+        groups.Version = 0
+        groups.GroupIndex = 0
+        groups.NumGroups = numGroups
+        ReDim groups.Group(numGroups)
+        For i As Integer = 0 To numGroups
+            groups.Group(i).Version = 0
+            groups.Group(i).ValueType = valueType
+            groups.Group(i).Value = If(i = 0, firstValue, otherValue)
+        Next i
+    End Sub
+End Module
+End Namespace
