@@ -53,7 +53,7 @@ Module SpotProcessing
                 ' Row 1 of the map-file variable is read as text to get the file name.
                 gApp.mapFactors(1).Var.Row = 1
                 gApp.mapFactors(1).Var.InternalType = _InternalType.Text
-                ma(0).FileIn = ExportHelpers.GetVarAsString(gApp.mapFactors(1).Var)
+                ma(0).FileIn = ExportHelpers.GetRowValue(gApp.mapFactors(1).Var)
                 If Len(ma(0).FileIn) > 0 Then
                     If FileHelpers.FileExists(ma(0).FileIn) Then
                         Dim errflag As Integer
@@ -228,16 +228,16 @@ Module SpotProcessing
                             Err.Description = StringTable2.GetText(1021881)
                             Err.Raise(33000)
                         End If
-                        RegressionModule.PromptOnMismatch(ExportHelpers.CurrentColumnCount(), gApp.saveFactor.Var.VarNo, gApp.saveCount, result)
+                        RegressionModule.PromptOnMismatch(ExportHelpers.GetLastDataColumn(), gApp.saveFactor.Var.VarNo, gApp.saveCount, result)
                         If result > 0 Then
                             Err.Description = StringTable2.GetText(1021984)
                             Err.Raise(33000)
                         End If
                     ElseIf Len(Trim(a_Programs(113).asnVar(0))) < 1 Then
                         If Math.Abs(a_Programs(gApp.ndx_save(4)).asnVar(0)) > 0 Then
-                            gApp.saveFactor.Var.VarNo = ExportHelpers.LastUsedColumn() + 1
+                            gApp.saveFactor.Var.VarNo = ExportHelpers.GetLastDataColumn() + 1
                         Else
-                            gApp.saveFactor.Var.VarNo = ExportHelpers.LastUsedColumn()
+                            gApp.saveFactor.Var.VarNo = ExportHelpers.GetLastDataColumn()
                         End If
                     Else
                         gApp.saveResults = 0
@@ -252,13 +252,13 @@ Module SpotProcessing
                         gApp.idFactor = factors(1).Clone()
                         result = 0
                         ' The ids take one column, hence the count of 1.
-                        RegressionModule.PromptOnMismatch(ExportHelpers.CurrentColumnCount(), gApp.idFactor.Var.VarNo, 1, result)
+                        RegressionModule.PromptOnMismatch(ExportHelpers.GetLastDataColumn(), gApp.idFactor.Var.VarNo, 1, result)
                         If result > 0 Then
                             Err.Description = StringTable2.GetText(1022330)
                             Err.Raise(33000)
                         End If
                     ElseIf Len(Trim(a_Programs(123).asnVar(0))) < 1 Then
-                        gApp.idFactor.Var.VarNo = ExportHelpers.LastUsedColumn()
+                        gApp.idFactor.Var.VarNo = ExportHelpers.GetLastDataColumn()
                     Else
                         gApp.saveIds = 0
                         Err.Description = StringTable2.GetText(1022494)
@@ -480,7 +480,7 @@ Module SpotProcessing
                 Dim ma(0) As MicroarrayFiles.MAFileType
                 gApp.mapFactors(1).Var.Row = 1
                 gApp.mapFactors(1).Var.InternalType = _InternalType.Text
-                ma(0).FileIn = ExportHelpers.GetVarAsString(gApp.mapFactors(1).Var)
+                ma(0).FileIn = ExportHelpers.GetRowValue(gApp.mapFactors(1).Var)
                 If Len(ma(0).FileIn) > 0 Then
                     If FileHelpers.FileExists(ma(0).FileIn) Then
                         Dim errflag As Integer
@@ -621,7 +621,7 @@ Module SpotProcessing
                             Err.Description = StringTable2.GetText(1021881)
                             Err.Raise(33000)
                         End If
-                        RegressionModule.PromptOnMismatch(ExportHelpers.CurrentColumnCount(), gApp.saveFactor.Var.VarNo, gApp.saveCount, result)
+                        RegressionModule.PromptOnMismatch(ExportHelpers.GetLastDataColumn(), gApp.saveFactor.Var.VarNo, gApp.saveCount, result)
                         If result > 0 Then
                             Err.Description = StringTable2.GetText(1021984)
                             Err.Raise(33000)
@@ -639,7 +639,7 @@ Module SpotProcessing
                     If rc > 0 Then
                         gApp.idFactor = factors(1).Clone()
                         result = 0
-                        RegressionModule.PromptOnMismatch(ExportHelpers.CurrentColumnCount(), gApp.idFactor.Var.VarNo, 1, result)
+                        RegressionModule.PromptOnMismatch(ExportHelpers.GetLastDataColumn(), gApp.idFactor.Var.VarNo, 1, result)
                         If result > 0 Then
                             Err.Description = StringTable2.GetText(1022330)
                             Err.Raise(33000)
