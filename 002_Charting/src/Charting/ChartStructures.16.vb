@@ -388,3 +388,24 @@ Partial Module ChartStructures
 
 End Module
 End Namespace
+
+Namespace Charting
+Partial Module ChartSymbolHelper
+    ''' <summary>
+    ''' Allocates the arrays PiePlotDataType.Load writes into: Margin (0=left, 1=right, 2=top,
+    ''' 3=bottom) and the two grid line pairs (0 and 1).
+    ''' </summary>
+    Friend Sub InitializePiePlotData(ByRef PD As ChartStructures.PiePlotDataType)
+        PD.Version = 0
+        ReDim PD.Margin(3)
+        ReDim PD.iGridLine1(1)
+        ReDim PD.iGridLine2(1)
+    End Sub
+
+    ''' <summary>Clears every field of PD, then allocates its arrays as InitializePiePlotData does.</summary>
+    Friend Sub Erase_PiePlotDataType(ByRef PD As ChartStructures.PiePlotDataType)
+        PD = New ChartStructures.PiePlotDataType
+        InitializePiePlotData(PD)
+    End Sub
+End Module
+End Namespace

@@ -799,3 +799,30 @@ Partial Module ChartStructures
 
 End Module
 End Namespace
+
+Namespace Charting
+Partial Module TextMeasurer
+    ''' <summary>
+    ''' The width and height, in the units of G, that the line's text takes in its font (name,
+    ''' size and the bold, italic and underline flags, any non-zero value being on).
+    ''' </summary>
+    Friend Sub MeasureText(ByVal TL As ChartStructures.TextLineStructure, ByRef Width As Single, ByRef Height As Single, ByVal G As Graphics)
+        Dim Style As FontStyle = FontStyle.Regular
+        If TL.Font.Bold <> 0 Then Style = Style Or FontStyle.Bold
+        If TL.Font.Italics <> 0 Then Style = Style Or FontStyle.Italic
+        If TL.Font.Underline <> 0 Then Style = Style Or FontStyle.Underline
+        Using F As New Font(TL.Font.FontName, CSng(Math.Max(1, TL.Font.Size)), Style)
+            Dim S As SizeF = G.MeasureString(TL.Text, F)
+            Width = S.Width
+            Height = S.Height
+        End Using
+    End Sub
+
+    ''' <summary>MeasureText converted to inches with the resolution of G.</summary>
+    Friend Sub GetTextLineYInches(ByVal TL As ChartStructures.TextLineStructure, ByRef Width As Single, ByRef Height As Single, ByVal G As Graphics)
+        MeasureText(TL, Width, Height, G)
+        Width = Width / G.DpiX
+        Height = Height / G.DpiY
+    End Sub
+End Module
+End Namespace
