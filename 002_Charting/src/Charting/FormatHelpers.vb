@@ -274,6 +274,16 @@ CTextFormat:
         End If
     End Sub
 
+    ''' <summary>A number in a display format string (the same codes VB.Format takes).</summary>
+    Public Function FormatDouble(ByVal value As Double, ByVal formatText As String) As String
+        Return VB.Format(value, formatText)
+    End Function
+
+    ''' <summary>A date in a display format string (the same codes VB.Format takes).</summary>
+    Public Function FormatDate(ByVal value As Date, ByVal formatText As String) As String
+        Return VB.Format(value, formatText)
+    End Function
+
     Public Function StripSymbols(ByVal text As String) As String
         Dim result As String = text
         ' Each replacement runs on the previous result, so order matters when one searched text
