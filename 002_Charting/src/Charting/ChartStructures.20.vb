@@ -21,16 +21,16 @@ Partial Module ChartStructures
             ' Every array must be allocated here, before any element is assigned. Later steps
             ' index Axis(0) to Axis(3), GridLine1 and GridLine2 (0 to 1), and DataBar, DataLine
             ' and DataTick (0 to 3). ReDim without Preserve drops whatever the arrays held.
-            ChartHelpers.InitializeAxisArray(3, Me.Axis)
+            ChartHelpers.InitializeAxes(3, Me.Axis)
             ReDim Me.GridLine1(1)
             ReDim Me.GridLine2(1)
-            Call Me.Legend.InitArrays()
+            Call Me.Legend.Initialize()
             Call Me.Labs.InitArrays()
-            Call Me.PlotData.InitArrays()
+            Call Me.PlotData.Initialize()
             ReDim Me.DataBar(3)
             ReDim Me.DataLine(3)
             ReDim Me.DataTick(3)
-            Call Me.Meta.InitArrays()
+            Call Me.Meta.Initialize()
 
             ' The data limits default to 0 to 100 on both axes with 20 points per group. NumGroups
             ' is then set by the subtype switch below.

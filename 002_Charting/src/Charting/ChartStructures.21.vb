@@ -17,16 +17,16 @@ Partial Module ChartStructures
             PlotSubType = d
             ' Axis(0) to Axis(3) are all written below, so this call must leave Axis with an upper
             ' bound of at least 3.
-            ChartHelpers.ResetAxes(3, Axis)
+            ChartHelpers.InitializeAxes(3, Axis)
             ' An upper bound of 1 gives two elements. Index 1 is set up as a horizontal line and
             ' index 0 as a vertical one further down.
             ReDim GridLine1(1), GridLine2(1)
-            Legend.Reset()
+            Legend.Initialize()
             Labs.Reset()
-            PlotData.Reset()
+            PlotData.Initialize()
             ' Upper bound 3 gives four entries, 0 to 3. Each one is filled in explicitly later.
             ReDim DataBar(3), DataLine(3), DataTick(3)
-            Meta.Reset()
+            Meta.Initialize()
             With DataLimits
                 .Version = 0
                 .NumPointsPerGroup = 5

@@ -19,7 +19,7 @@ Partial Friend Module ChartStructures
             ' defaults for its current subtype.
             If NRead <= 10 Then
                 'only initial values in array, stop reading
-                Initialize(CInt(PlotSubType))
+                ApplyPlotSubType(CInt(PlotSubType))
                 Return
             End If
             ' i always holds the index of the last field consumed. Each "i += 1" comes before its
@@ -31,11 +31,11 @@ Partial Friend Module ChartStructures
             ' fresh values instead of values from an earlier load.
             ChartHelpers.InitializeAxes(3, Axis)
             ReDim GridLine1(1), GridLine2(1)
-            Legend.InitializeVariables()
+            Legend.Initialize()
             Labs.InitializeVariables()
-            PlotData.InitializeVariables()
+            PlotData.Initialize()
             ReDim DataBar(3), DataLine(3), DataTick(3)
-            Meta.InitializeVariables()
+            Meta.Initialize()
 
             ' CInt on a Double rounds to the nearest integer, with halves going to even, so 2.5
             ' gives 2 and 3.5 gives 4. A value outside the Int32 range raises an
@@ -87,7 +87,7 @@ Partial Friend Module ChartStructures
             ' 200 and i at 60, NumLines can be at most 140. A value of -1 gives an empty array and
             ' the loop reads nothing.
             If NumLines < -1 OrElse NumLines > DIVX.GetUpperBound(0) - i Then
-                Initialize(CInt(PlotSubType))
+                ApplyPlotSubType(CInt(PlotSubType))
                 Return
             End If
             ' Line(0) is allocated but never filled here, because entries are read from index 1 to
@@ -107,7 +107,7 @@ Partial Friend Module ChartStructures
             ' from 0 and reads NumPaintListBoxOrder + 1 fields. For example, with an upper bound
             ' of 200 and i at 90, the count must be at most 109, which reads 110 fields.
             If NumPaintListBoxOrder < -1 OrElse NumPaintListBoxOrder >= DIVX.GetUpperBound(0) - i Then
-                Initialize(CInt(PlotSubType))
+                ApplyPlotSubType(CInt(PlotSubType))
                 Return
             End If
             ' A count of -1 yields an empty order array and no fields are consumed.
@@ -186,11 +186,11 @@ Partial Friend Module ChartStructures
 
             ChartHelpers.InitializeAxes(3, Axis)
             ReDim GridLine1(1), GridLine2(1)
-            Legend.InitializeVariables()
+            Legend.Initialize()
             Labs.InitializeVariables()
-            PlotData.InitializeVariables()
+            PlotData.Initialize()
             ReDim DataBar(3), DataLine(3), DataTick(3)
-            Meta.InitializeVariables()
+            Meta.Initialize()
 
             i += 1 : Version = CInt(ColorConversion.ToDouble2(DIVX(i)))
             i += 1 : NumItems = CInt(ColorConversion.ToDouble2(DIVX(i)))
