@@ -322,6 +322,129 @@ Partial Module ChartStructures
 		Public YProbshape As Double
 		Public XProbShape As Double
 
+		''' <summary>
+		''' Defaults: 12-pixel margins, a 500 by 500 data area, alpha 0.05, N 100, both fills and the
+		''' frame from their default text, and every range, group and axis setting at zero. Margin
+		''' and LogScale get four entries (0 to 3), the grid line pairs two.
+		''' </summary>
+		Friend Sub Initialize()
+			Version = 0
+			ReDim Margin(3), LogScale(3), iGridLine1(1), iGridLine2(1), GroupVars(0)
+			For k As Integer = 0 To 3
+				Margin(k) = 12
+			Next k
+			DataWidth = 500 : DataHeight = 500
+			PlotType = 0 : Orientation = 0 : Overlay = 0
+			Alpha = 0.05 : N = 100
+			BackgroundFill.Parse(StringTable2.GetText(50052))
+			BackgroundFrame.Parse(StringTable2.GetText(50052))
+			InteriorFill.Parse(StringTable2.GetText(50052))
+			BackgroundTransparency = 0 : InteriorTransparency = 0
+			ShowBackgroundFill = 1 : ShowBackgroundFrame = 0 : ShowInteriorFill = 1
+			NumPolys = 2 : NumConfLimits = 100 : NumSplines = 100 : SmoothSize = 1
+			iX = 0 : iY = 0
+			XMin = 0 : XMax = 0 : YMin = 0 : YMax = 0 : ZMin = 0 : ZMax = 0
+			XAxisSet = 0 : YAxisSet = 0 : ZAxisSet = 0
+			NumGroups = 0 : NumGroupVars = 0 : MaxGroupVars = 0
+			DataLabelVar = 0 : RadiusVar = 0 : RadiusPctMin = 0 : RadiusPctMax = 0
+			Xadd = 0 : Yadd = 0 : Xpower = 0 : Ypower = 0
+			Xprobscale = 0 : Yprobscale = 0 : YProbshape = 0 : XProbShape = 0
+		End Sub
+
+		''' <summary>
+		''' The settings joined with ChDel2 in the order ParseText reads them; GroupVars 1 to
+		''' NumGroupVars follow MaxGroupVars.
+		''' </summary>
+		Friend Function Serialize() As String
+			Dim S As String = ReportSettings.ChDel2
+			Dim St As String = Version.ToString
+			St &= S & Margin(2) & S & Margin(3) & S & Margin(0) & S & Margin(1)
+			St &= S & DataHeight & S & DataWidth & S & PlotType & S & Orientation & S & Overlay
+			St &= S & Alpha.ToString & S & N & S & ShowBackgroundFill & S & ShowBackgroundFrame & S & ShowInteriorFill
+			St &= S & BackgroundFrame.Serialize & S & BackgroundFill.Serialize
+			St &= S & BackgroundTransparency & S & InteriorTransparency & S & InteriorFill.Serialize
+			St &= S & NumPolys & S & NumConfLimits & S & NumSplines & S & SmoothSize
+			St &= S & XMin.ToString & S & XMax.ToString & S & YMin.ToString & S & YMax.ToString & S & ZMin.ToString & S & ZMax.ToString
+			St &= S & XAxisSet & S & YAxisSet & S & ZAxisSet
+			St &= S & iGridLine1(1) & S & iGridLine2(1) & S & iGridLine1(0) & S & iGridLine2(0)
+			St &= S & NumGroups & S & NumGroupVars & S & MaxGroupVars
+			For k As Integer = 1 To NumGroupVars
+				St &= S & GroupVars(k)
+			Next k
+			St &= S & DataLabelVar & S & RadiusVar & S & RadiusPctMin & S & RadiusPctMax
+			St &= S & Xadd.ToString & S & Yadd.ToString & S & Xpower & S & Ypower
+			St &= S & Xprobscale & S & Yprobscale & S & YProbshape.ToString & S & XProbShape.ToString
+			Return St
+		End Function
+
+		''' <summary>Reads what Serialize writes; ten fields or fewer give the Initialize defaults.</summary>
+		Friend Sub ParseText(ByVal d As String)
+			Dim c() As String = {StringTable2.GetText(2624)}
+			If LineParser.ParseFields(d, ReportSettings.ChDel2, c) <= 10 Then
+				Initialize()
+				Exit Sub
+			End If
+			ReDim Margin(3), LogScale(3), iGridLine1(1), iGridLine2(1)
+			Dim j As Integer = 0
+			j += 1 : Version = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : Margin(2) = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : Margin(3) = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : Margin(0) = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : Margin(1) = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : DataHeight = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : DataWidth = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : PlotType = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : Orientation = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : Overlay = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : Alpha = ColorConversion.ToDouble2(c(j))
+			j += 1 : N = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : ShowBackgroundFill = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : ShowBackgroundFrame = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : ShowInteriorFill = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : BackgroundFrame.Parse(c(j))
+			j += 1 : BackgroundFill.Parse(c(j))
+			j += 1 : BackgroundTransparency = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : InteriorTransparency = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : InteriorFill.Parse(c(j))
+			j += 1 : NumPolys = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : NumConfLimits = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : NumSplines = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : SmoothSize = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : XMin = ColorConversion.ToDouble2(c(j))
+			j += 1 : XMax = ColorConversion.ToDouble2(c(j))
+			j += 1 : YMin = ColorConversion.ToDouble2(c(j))
+			j += 1 : YMax = ColorConversion.ToDouble2(c(j))
+			j += 1 : ZMin = ColorConversion.ToDouble2(c(j))
+			j += 1 : ZMax = ColorConversion.ToDouble2(c(j))
+			j += 1 : XAxisSet = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : YAxisSet = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : ZAxisSet = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : iGridLine1(1) = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : iGridLine2(1) = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : iGridLine1(0) = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : iGridLine2(0) = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : NumGroups = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : NumGroupVars = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : MaxGroupVars = CInt(ColorConversion.ToDouble2(c(j)))
+			ReDim GroupVars(NumGroupVars)
+			For k As Integer = 1 To NumGroupVars
+				j += 1 : GroupVars(k) = CInt(ColorConversion.ToDouble2(c(j)))
+			Next k
+			j += 1 : DataLabelVar = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : RadiusVar = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : RadiusPctMin = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : RadiusPctMax = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : Xadd = ColorConversion.ToDouble2(c(j))
+			j += 1 : Yadd = ColorConversion.ToDouble2(c(j))
+			j += 1 : Xpower = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : Ypower = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : Xprobscale = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : Yprobscale = CInt(ColorConversion.ToDouble2(c(j)))
+			j += 1 : YProbshape = ColorConversion.ToDouble2(c(j))
+			j += 1 : XProbShape = ColorConversion.ToDouble2(c(j))
+		End Sub
+
+
 		Friend Function [Clone]() As Object Implements System.ICloneable.Clone
 
 			Dim retval As PlotDataType
