@@ -274,3 +274,85 @@ Partial Module ChartStructures
 
 End Module
 End Namespace
+
+Namespace Charting
+Partial Module BarAreaPlots
+    ''' <summary>
+    ''' A Bland-Altman (difference) plot: the scatter plot parts it draws, plus the difference line,
+    ''' its confidence lines and the upper and lower limit lines with theirs.
+    ''' </summary>
+    Public Structure BAPlotType
+        Public Axis() As ChartStructures.AxisParmsType
+        Public Meta As ChartStructures.MetaType
+        Public Legend As ChartStructures.LegendType
+        Public PD As ChartStructures.PlotDataType
+        Public Symbols As ChartStructures.SymbolGroupsStructure
+        Public ExtraSymbols As ChartStructures.SymbolGroupsStructure
+        Public Sun As ChartStructures.SunFlowerStructure
+        Public DataBar() As ChartStructures.BarType
+        Public DataTick() As ChartStructures.TickmarkStructure
+        Public DataLine() As ChartStructures.LineType
+        Public NumLines As Integer
+        Public Line() As ChartStructures.ActiveLineStructure
+        Public ExtraLines() As ChartStructures.ExtraLineStructure
+        Public CurveFitFlag As Integer
+        Public RegLine As ChartStructures.LineType
+        Public ResidLine As ChartStructures.LineType
+        Public LinRegXY As ChartStructures.LineType
+        Public OrthReg As ChartStructures.LineType
+        Public RobRegM As ChartStructures.LineType
+        Public RobRegQ As ChartStructures.LineType
+        Public Spline As ChartStructures.LineType
+        Public Loess As ChartStructures.LineType
+        Public Poly As ChartStructures.LineType
+        Public MedSmooth As ChartStructures.LineType
+        Public ProbEllipse As ChartStructures.LineType
+        Public ConnLine As ChartStructures.LineType
+        Public ConBand As ChartStructures.LineType
+        Public CLMean As ChartStructures.LineType
+        Public CLInd As ChartStructures.LineType
+        Public MeanLineHort As ChartStructures.LineType
+        Public MeanLineVert As ChartStructures.LineType
+        Public DiffLine As ChartStructures.LineType
+        Public DiffCILine As ChartStructures.LineType
+        Public UpperLine As ChartStructures.LineType
+        Public UpperCILine As ChartStructures.LineType
+        Public LowerLine As ChartStructures.LineType
+        Public LowerCILine As ChartStructures.LineType
+    End Structure
+End Module
+
+Partial Module DoseResponsePlots
+    ''' <summary>A dose-response plot: the scatter plot parts it draws, plus the Deming regression lines.</summary>
+    Public Structure DRPlotType
+        Public Axis() As ChartStructures.AxisParmsType
+        Public Meta As ChartStructures.MetaType
+        Public Legend As ChartStructures.LegendType
+        Public PD As ChartStructures.PlotDataType
+        Public Symbols As ChartStructures.SymbolGroupsStructure
+        Public ExtraSymbols As ChartStructures.SymbolGroupsStructure
+        Public NumLines As Integer
+        Public Line() As ChartStructures.ActiveLineStructure
+        Public ExtraLines() As ChartStructures.ExtraLineStructure
+        Public RegLine As ChartStructures.LineType
+        Public LinRegXY As ChartStructures.LineType
+        Public OrthReg As ChartStructures.LineType
+        Public RobRegM As ChartStructures.LineType
+        Public RobRegQ As ChartStructures.LineType
+        Public Spline As ChartStructures.LineType
+        Public Loess As ChartStructures.LineType
+        Public Poly As ChartStructures.LineType
+        Public MedSmooth As ChartStructures.LineType
+        Public ProbEllipse As ChartStructures.LineType
+        Public ConnLine As ChartStructures.LineType
+        Public ConBand As ChartStructures.LineType
+        Public CLMean As ChartStructures.LineType
+        Public CLInd As ChartStructures.LineType
+        Public MeanLineHort As ChartStructures.LineType
+        Public MeanLineVert As ChartStructures.LineType
+        Public DemingRegLine As ChartStructures.LineType
+        Public DemingResidLine As ChartStructures.LineType
+        Public DemingCLMeanLine As ChartStructures.LineType
+    End Structure
+End Module
+End Namespace
