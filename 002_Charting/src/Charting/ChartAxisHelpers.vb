@@ -2529,6 +2529,11 @@ Partial Module ChartAxisHelpers
 
     End Sub
 
+    ''' <summary>The logarithm of x to the given base (x and base positive, base not 1).</summary>
+    Public Function LogBase(ByVal x As Double, ByVal base As Double) As Double
+        Return Math.Log(x) / Math.Log(base)
+    End Function
+
     ''' <summary>
     ''' Rounds Info to 1, 2, 5 or 10 times a power of MaxOriginal, and returns 0 for non-positive
     ''' inputs or any other Type. With MaxOriginal 10 and Power 2, Temp is 100. Info 250 then gives
@@ -2541,7 +2546,7 @@ Partial Module ChartAxisHelpers
         Dim Temp As Double, X1 As Double
 
         If (Info > 0) And (MaxOriginal > 0) Then
-            Power = CInt(Floor(NumDigits(Info, MaxOriginal)))
+            Power = CInt(Floor(LogBase(Info, MaxOriginal)))
             Temp = MaxOriginal ^ Power
             X1 = Info / Temp
             ' Type 0 rounds to the nearest nice value at 1.5, 3 and 7. Type 1 always rounds up.

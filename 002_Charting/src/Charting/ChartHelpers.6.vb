@@ -577,7 +577,7 @@ Partial Module ChartHelpers
 
         ' Decimals follow the interval's magnitude. Interval 0.25 in base 10 gives 1, and Interval
         ' 50 gives -1, which is then clamped to 0.
-        InRefNumbers.Decimals = -Math.Floor(ChartAxisHelpers.LogToBase(InRefNumbers.Interval, InRefNumbers.Base))
+        InRefNumbers.Decimals = -Math.Floor(ChartAxisHelpers.LogBase(InRefNumbers.Interval, InRefNumbers.Base))
         If InRefNumbers.Decimals < 0 Then InRefNumbers.Decimals = 0
 
         ' The ends are snapped outward to multiples of Interval. InMin 3.2 and InMax 47 with
