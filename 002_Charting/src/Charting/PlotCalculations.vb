@@ -891,6 +891,11 @@ Namespace Charting
 			BuildNumberFormat = formatText
 		End Function
 
+		''' <summary>An axis reference value as label text in the format BuildNumberFormat made.</summary>
+		Public Function FormatLabel(ByVal value As Double, ByVal formatText As String) As String
+			Return Microsoft.VisualBasic.Format(value, formatText)
+		End Function
+
 		''' <summary>
 		''' The same rules as BuildNumberFormat with a caller-chosen width. leadingDecimal True
 		''' selects the text used for decimalStyle −1.
