@@ -47,18 +47,18 @@ Partial Module ChartStructures
         Sub SetDefaults()
             ' Code below indexes Axis(0) through Axis(3), so this call has to leave at least four
             ' entries.
-            ChartHelpers.ReDimAxis(3, Axis)
+            ChartHelpers.InitializeAxes(3, Axis)
             ' Bound 1 gives slots 0 and 1. Both are filled further down, 0 with vertical lines and
             ' 1 with horizontal ones.
             ReDim GridLine1(1)
             ReDim GridLine2(1)
-            Legend.Erase_LegendType()
+            Legend.Initialize()
             LegendLabelsOut.Erase_LegendPieLabelType()
             LegendLabelsValues.Erase_LegendPieLabelType()
             LegendLabelsPercents.Erase_LegendPieLabelType()
             Labs.Erase_TitlesStructure()
             ChartSymbolHelper.Erase_PiePlotDataType(PD)
-            Meta.Erase_MetaType()
+            Meta.Initialize()
             Ex.Version = 0                          'Special Max/Min Range Structure (All variables Real)
             Ex.NumGroups = 5
             Ex.NumPointsPerGroup = 1
@@ -377,7 +377,7 @@ Partial Module ChartStructures
                 .Ref.MinRefPtStr = ""
                 .Ref.Label.Erase_TextLineStructure(1, "")
                 .Ref.Label.ResetLayout(4)
-                .Ref.Format.Erase_AxisFormatStructure(0)
+                .Ref.Format.ResetDefaults(0)
                 .Ref.Characters = 8
                 .Ref.NumRefs = 0
                 ' NumRefs = 0 still leaves one slot at index 0, and the next two lines clear it.
@@ -417,7 +417,7 @@ Partial Module ChartStructures
                 .Ref.MinRefPtStr = ""
                 .Ref.Label.Erase_TextLineStructure(1, "")
                 .Ref.Label.ResetLayout(12)
-                .Ref.Format.Erase_AxisFormatStructure(0)
+                .Ref.Format.ResetDefaults(0)
                 .Ref.Characters = 8
                 .Ref.NumRefs = 0
                 ReDim .Ref.RefValue(.Ref.NumRefs)

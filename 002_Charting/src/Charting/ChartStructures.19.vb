@@ -5,6 +5,81 @@ Partial Module ChartStructures
     Partial Structure ScatterPlotType
         Implements ICloneable 'DeepCopy
 
+        Public Version As Integer
+        Public PlotSubType As Integer
+        Public NumItems As Integer
+        Public NumLines As Integer
+        Public NumSyms As Integer
+        Public NumSymRefs As Integer
+        Public NoIntercept As Integer
+        Public Xfactor As Double
+        Public Yfactor As Double
+        Public NumPaintListBoxOrder As Integer
+        Public PaintListBoxOrder() As Integer
+        Public Axis() As AxisParmsType
+        Public BorderBoxHort As BorderBoxPlotType
+        Public BorderBoxVert As BorderBoxPlotType
+        Public BorderDotHort As BorderDotPlotType
+        Public BorderDotVert As BorderDotPlotType
+        Public BorderDTraceHort As BorderDTraceType
+        Public BorderDTraceVert As BorderDTraceType
+        Public BorderHistoHort As BorderHistoType
+        Public BorderHistoVert As BorderHistoType
+        Public BorderOrderHort() As Integer
+        Public BorderOrderVert() As Integer
+        Public ConfidenceIndividual As LineType
+        Public CLIndFill As FillGroupsStructure
+        Public CLMean As LineType
+        Public CLMeanFill As FillGroupsStructure
+        Public ConBand As LineType
+        Public ConBandFill As FillGroupsStructure
+        Public ConnLine As LineType
+        Public ConnFill As FillGroupsStructure
+        Public DataBar() As BarType
+        Public DataLine() As LineType
+        Public DataTick() As TickmarkStructure
+        Public DataLimits As DataLimitsType
+        Public DataLabel As TextLineStructure
+        Public DataLabelPosition As Integer
+        Public DataLabelOverrideColor As Integer
+        Public DataLabelOverrideSize As Integer
+        Public ExtraSymbols As SymbolGroupsStructure
+        Public GridLine1() As Line1Type
+        Public GridLine2() As Line1Type
+        Public Line() As ActiveLineStructure
+        Public Line45 As Line1Type
+        Public Line45Fill As FillStructure
+        Public Line45FillActive As Integer
+        Public Line45FillTransparency As Integer
+        Public Line45FillDirection As Integer
+        Public LinRegXY As LineType
+        Public Labs As TitlesStructure
+        Public Legend As LegendType
+        Public Loess As LineType
+        Public LoessFill As FillGroupsStructure
+        Public MeanLineHort As LineType
+        Public MeanLineVert As LineType
+        Public MedSmooth As LineType
+        Public MedSmoothFill As FillGroupsStructure
+        Public Meta As MetaType
+        Public OrthReg As LineType
+        Public PlotData As PlotDataType
+        Public Poly As LineType
+        Public PolyFill As FillGroupsStructure
+        Public ProbEllipse As LineType
+        Public ProbEllipseFill As FillGroupsStructure
+        Public RegLine As LineType
+        Public RegFill As FillGroupsStructure
+        Public ResidLine As LineType
+        Public RobRegM As LineType
+        Public RobRegQ As LineType
+        Public Spline As LineType
+        Public SplineFill As FillGroupsStructure
+        Public SunFlower As SunFlowerStructure
+        Public Symbols As SymbolGroupsStructure
+        Public RawDataSymbols As SymbolGroupsStructure
+        Public XErrBar As ScatErrorBarStructure
+        Public YErrBar As ScatErrorBarStructure
         Public ExtraLines() As ExtraLineStructure
         Public ExtraLineAddEnds() As LineAddEndsType
         Public Metafile As System.Drawing.Imaging.Metafile
@@ -197,5 +272,87 @@ Partial Module ChartStructures
     End Structure
 
 
+End Module
+End Namespace
+
+Namespace Charting
+Partial Module BarAreaPlots
+    ''' <summary>
+    ''' A Bland-Altman (difference) plot: the scatter plot parts it draws, plus the difference line,
+    ''' its confidence lines and the upper and lower limit lines with theirs.
+    ''' </summary>
+    Public Structure BAPlotType
+        Public Axis() As ChartStructures.AxisParmsType
+        Public Meta As ChartStructures.MetaType
+        Public Legend As ChartStructures.LegendType
+        Public PD As ChartStructures.PlotDataType
+        Public Symbols As ChartStructures.SymbolGroupsStructure
+        Public ExtraSymbols As ChartStructures.SymbolGroupsStructure
+        Public Sun As ChartStructures.SunFlowerStructure
+        Public DataBar() As ChartStructures.BarType
+        Public DataTick() As ChartStructures.TickmarkStructure
+        Public DataLine() As ChartStructures.LineType
+        Public NumLines As Integer
+        Public Line() As ChartStructures.ActiveLineStructure
+        Public ExtraLines() As ChartStructures.ExtraLineStructure
+        Public CurveFitFlag As Integer
+        Public RegLine As ChartStructures.LineType
+        Public ResidLine As ChartStructures.LineType
+        Public LinRegXY As ChartStructures.LineType
+        Public OrthReg As ChartStructures.LineType
+        Public RobRegM As ChartStructures.LineType
+        Public RobRegQ As ChartStructures.LineType
+        Public Spline As ChartStructures.LineType
+        Public Loess As ChartStructures.LineType
+        Public Poly As ChartStructures.LineType
+        Public MedSmooth As ChartStructures.LineType
+        Public ProbEllipse As ChartStructures.LineType
+        Public ConnLine As ChartStructures.LineType
+        Public ConBand As ChartStructures.LineType
+        Public CLMean As ChartStructures.LineType
+        Public CLInd As ChartStructures.LineType
+        Public MeanLineHort As ChartStructures.LineType
+        Public MeanLineVert As ChartStructures.LineType
+        Public DiffLine As ChartStructures.LineType
+        Public DiffCILine As ChartStructures.LineType
+        Public UpperLine As ChartStructures.LineType
+        Public UpperCILine As ChartStructures.LineType
+        Public LowerLine As ChartStructures.LineType
+        Public LowerCILine As ChartStructures.LineType
+    End Structure
+End Module
+
+Partial Module DoseResponsePlots
+    ''' <summary>A dose-response plot: the scatter plot parts it draws, plus the Deming regression lines.</summary>
+    Public Structure DRPlotType
+        Public Axis() As ChartStructures.AxisParmsType
+        Public Meta As ChartStructures.MetaType
+        Public Legend As ChartStructures.LegendType
+        Public PD As ChartStructures.PlotDataType
+        Public Symbols As ChartStructures.SymbolGroupsStructure
+        Public ExtraSymbols As ChartStructures.SymbolGroupsStructure
+        Public NumLines As Integer
+        Public Line() As ChartStructures.ActiveLineStructure
+        Public ExtraLines() As ChartStructures.ExtraLineStructure
+        Public RegLine As ChartStructures.LineType
+        Public LinRegXY As ChartStructures.LineType
+        Public OrthReg As ChartStructures.LineType
+        Public RobRegM As ChartStructures.LineType
+        Public RobRegQ As ChartStructures.LineType
+        Public Spline As ChartStructures.LineType
+        Public Loess As ChartStructures.LineType
+        Public Poly As ChartStructures.LineType
+        Public MedSmooth As ChartStructures.LineType
+        Public ProbEllipse As ChartStructures.LineType
+        Public ConnLine As ChartStructures.LineType
+        Public ConBand As ChartStructures.LineType
+        Public CLMean As ChartStructures.LineType
+        Public CLInd As ChartStructures.LineType
+        Public MeanLineHort As ChartStructures.LineType
+        Public MeanLineVert As ChartStructures.LineType
+        Public DemingRegLine As ChartStructures.LineType
+        Public DemingResidLine As ChartStructures.LineType
+        Public DemingCLMeanLine As ChartStructures.LineType
+    End Structure
 End Module
 End Namespace
