@@ -3,7 +3,7 @@ Partial Module CurveFit
 
     ''' <summary>
     ''' One observation of a fitted curve: its raw and transformed X and Y, its count (weight),
-    ''' its residual in transformed units and its data row.
+    ''' its residuals in transformed and raw units, its predicted value and its data row.
     ''' </summary>
     <Serializable()> _
     Public Structure CFDataType
@@ -14,6 +14,8 @@ Partial Module CurveFit
         Public YTran As Double
         Public Cnt As Double
         Public ResidTran As Double
+        Public ResidRaw As Double
+        Public PredVal As Double
         Public Row As Integer
 
         Public Function Clone() As Object Implements ICloneable.Clone

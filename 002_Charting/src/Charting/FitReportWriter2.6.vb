@@ -38,9 +38,9 @@ SecondTry:
         If d.ShowIters = 1 Then
             AddIterationLine(d)
             With d.Iter(d.NumIterLines)
-                .RecordType = 0
+                .IterType = 0
                 .Iteration = d.Iteration
-                .SSEr = d.FPT.SumSquares
+                .Discrepancy = d.FPT.SumSquares
                 .Lambda = d.Lambda
                 ' Estimates are copied element by element so later changes leave the log intact.
                 ReDim .Beta(d.FPT.NumParms)
@@ -149,7 +149,7 @@ SecondTry:
                     If d.ShowIters = 1 Then
                         AddIterationLine(d)
                         With d.Iter(d.NumIterLines)
-                            .RecordType = 1
+                            .IterType = 1
                             .Text = StringTable2.GetText(824153) & d.BetaName(y)
                         End With
                     End If
@@ -195,7 +195,7 @@ SecondSolve:
             If d.ShowIters = 1 Then
                 AddIterationLine(d)
                 With d.Iter(d.NumIterLines)
-                    .RecordType = 1
+                    .IterType = 1
                     .Text = StringTable2.GetText(1132536)
                 End With
             End If
@@ -273,7 +273,7 @@ SecondSolve:
         If stepLen < d.StepSize AndAlso d.ShowIters = 1 Then
             AddIterationLine(d)
             With d.Iter(d.NumIterLines)
-                .RecordType = 1
+                .IterType = 1
                 .Text = StringTable2.GetText(824190) & CStr(CSng(stepLen)) & StringTable2.GetText(824231)
             End With
         End If
@@ -293,12 +293,12 @@ SecondSolve:
             If d.ShowIters = 1 Then
                 AddIterationLine(d)
                 With d.Iter(d.NumIterLines)
-                    .RecordType = 1
+                    .IterType = 1
                     .Text = StringTable2.GetText(725382)
                 End With
                 AddIterationLine(d)
                 With d.Iter(d.NumIterLines)
-                    .RecordType = 1
+                    .IterType = 1
                     .Text = StringTable2.GetText(50052)
                 End With
             End If
@@ -312,12 +312,12 @@ SecondSolve:
             If d.ShowIters = 1 Then
                 AddIterationLine(d)
                 With d.Iter(d.NumIterLines)
-                    .RecordType = 1
+                    .IterType = 1
                     .Text = StringTable2.GetText(725435)
                 End With
                 AddIterationLine(d)
                 With d.Iter(d.NumIterLines)
-                    .RecordType = 1
+                    .IterType = 1
                     .Text = StringTable2.GetText(50052)
                 End With
             End If
@@ -342,7 +342,7 @@ SecondSolve:
                         If d.ShowIters = 1 Then
                             AddIterationLine(d)
                             With d.Iter(d.NumIterLines)
-                                .RecordType = 1
+                                .IterType = 1
                                 .Text = StringTable2.GetText(1132617) & d.BetaName(p)
                             End With
                         End If
@@ -353,7 +353,7 @@ SecondSolve:
                         If d.ShowIters = 1 Then
                             AddIterationLine(d)
                             With d.Iter(d.NumIterLines)
-                                .RecordType = 1
+                                .IterType = 1
                                 .Text = StringTable2.GetText(1132670) & d.BetaName(p)
                             End With
                         End If
