@@ -329,7 +329,7 @@ Partial Module ExportHelpers
                 If sheet Is AppContext.ChartFormFactory.ActiveForm.DataSheet Then
                     ' Only the data sheet converts the value by the column's kind. The variable
                     ' sheets keep the value as given.
-                    value = SpreadHelpers.ConvertValueByKind(value, GetColumnKind(column))
+                    value = SpreadHelpers.ConvertValueByKind(value, GetVarType(column))
                 End If
                 sheet.SetValue(row - 1, column - 1, value)
             End If
@@ -345,6 +345,105 @@ Partial Module ExportHelpers
         ' The cell is marked with its 1-based row and column even when the set failed.
         ReportSettings.ChangeLog.MarkCell(row, column)
     End Sub
+
+    ''' <summary>
+    ''' Writes a value into the data sheet at row and column (1-based), through SetCellValueSafe.
+    ''' </summary>
+    Public Sub SetCellValue(ByVal value As Object, ByVal row As Integer, ByVal column As Integer)
+        SetCellValueSafe(AppContext.ChartFormFactory.ActiveForm.DataSheet, row, column, value)
+    End Sub
+
+    ''' <summary>
+    ''' One field of a variable's information, read from the variable sheet where ApplyCellChange
+    ''' writes it: row field + 1, column = the variable number (both 1-based).
+    ''' </summary>
+    Public Function GetFieldValue(ByVal field As ImportSettings.VariableField, ByVal column As Integer) As Object
+        Return GetCellValue(AppContext.ChartFormFactory.ActiveForm.VariableSheet, field + 1, column)
+    End Function
+
+    ''' <summary>The data kind of variable varNo (its ColumnSpan field, as ReadVarInfoField reads it).</summary>
+    Public Function GetVarType(ByVal varNo As Integer) As ValueModule.DataKind
+        Return CType(CInt(GetFieldValue(ImportSettings.VariableField.ColumnSpan, varNo)), ValueModule.DataKind)
+    End Function
+
+    ''' <summary>The format of variable varNo (its Format2 field).</summary>
+    Public Function GetVariableFormat(ByVal varNo As Integer) As String
+        Return CStr(GetFieldValue(ImportSettings.VariableField.Format2, varNo))
+    End Function
+
+    ''' <summary>The label of variable varNo (its ColumnHeader2 field).</summary>
+    Public Function GetVariableLabel(ByVal varNo As Integer) As String
+        Return CStr(GetFieldValue(ImportSettings.VariableField.ColumnHeader2, varNo))
+    End Function
+
+    ''' <summary>
+    ''' The number (1-based column) of the variable with this name, compared without case and
+    ''' outer blanks; 0 when no variable has it.
+    ''' </summary>
+    Public Function FindVariableIndex(ByVal name As String) As Integer
+        Dim column As Integer
+        For column = 1 To Tolerances.MaxColumns
+            If UCase(Trim(CStr(GetFieldValue(ImportSettings.VariableField.Column2, column)))) = UCase(Trim(name)) Then
+                Return column
+            End If
+        Next column
+        Return 0
+    End Function
+
+    ''' <summary>
+    ''' The value the variable sheet's ColumnSpan cell holds for a data kind: its number, the
+    ''' value ReadVarInfoField and GetVarType turn back into the kind.
+    ''' </summary>
+    Public Function GetKindIndex(ByVal kind As ValueModule.DataKind) As Integer
+        Return CInt(kind)
+    End Function
+
+    ''' <summary>
+    ''' The value of variable v.VarNo in row v.Row of the data sheet (both 1-based). An empty cell,
+    ''' a value in v.Missing(1 to NumMissing), a non-number for a numeric variable or a transform
+    ''' outside its domain sets v.IsMissing and gives the missing value (-1.7E+308 for a numeric or
+    ''' date variable, "" for text). A numeric value goes through the variable's power transform
+    ''' (powertrans, addconstant); a date is read as its day number.
+    ''' </summary>
+    Public Function GetRowValue(ByRef v As ValueModule.ValueType) As Object
+        Dim value As Object = GetCellValue(AppContext.ChartFormFactory.ActiveForm.DataSheet, v.Row, v.VarNo)
+        Dim index As Integer
+        Dim missingValue As Object = ""
+        If v.InternalType = BRAVATRO.Enums._InternalType.Numeric Or v.InternalType = BRAVATRO.Enums._InternalType.Date Then
+            missingValue = -1.7E+308
+        End If
+        v.IsMissing = False
+        If value Is Nothing OrElse Trim(CStr(value)) = "" Then
+            v.IsMissing = True
+            Return missingValue
+        End If
+        For index = 1 To v.NumMissing
+            If CStr(v.Missing(index)) = CStr(value) Then
+                v.IsMissing = True
+                Return missingValue
+            End If
+        Next index
+        Select Case v.InternalType
+            Case BRAVATRO.Enums._InternalType.Numeric
+                If Not IsNumeric(value) Then
+                    v.IsMissing = True
+                    Return missingValue
+                End If
+                value = ApplyForwardTransform(v.powertrans, v.addconstant, CDbl(value))
+                If value = -1.7E+308 Then
+                    v.IsMissing = True
+                    Return missingValue
+                End If
+            Case BRAVATRO.Enums._InternalType.Date
+                If IsDate(value) Then
+                    value = CDate(value).ToOADate()
+                ElseIf Not IsNumeric(value) Then
+                    v.IsMissing = True
+                    Return missingValue
+                End If
+        End Select
+        Return value
+    End Function
 
     ''' <summary>
     ''' Does nothing for column 0 or less. The variable sheet row is field + 1.
