@@ -48,6 +48,7 @@ Partial Module CurveFit
         Public MSError As Double
         Public Mult() As Double
         Public NM As Integer
+        Public NoCI As Integer
         Public NumFpts As Integer
         Public NumNmObs As Integer
         Public NumObs As Integer
