@@ -215,7 +215,7 @@ cleanup:
         ' Returns the text shown for a variable in the current mode.
         Select Case CurrentFilterMode
             Case ImportSettings.VariableField.ColumnHeader2
-                Return ExportHelpers.GetColumnName(indx)
+                Return ExportHelpers.GetVariableLabel(indx)
             Case ImportSettings.VariableField.Header2
                 Dim s As String
                 s = AppHelpers.TruncateText(CStr(ExportHelpers.GetFieldValue(ImportSettings.VariableField.Header2, indx)), 30)
@@ -230,7 +230,7 @@ cleanup:
                     For i As Integer = 1 To ActiveFilter.NumConditions
                         With ActiveFilter.Conditions(i)
                             If .ConditionType <> ImportSettings.ConditionKind.None2 Then
-                                If ExportHelpers.GetVariableIndex(.VarName) = indx Then
+                                If ExportHelpers.FindVariableIndex(.VarName) = indx Then
                                     Dim t As String = ConditionChecker.BuildFilterCondition(ActiveFilter.Conditions(i), ImportSettings.ConditionFormat.Raw)
                                     If t <> "" Then
                                         s = s & ValueModule.Separator & t

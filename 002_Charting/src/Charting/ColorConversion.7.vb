@@ -189,7 +189,7 @@ Partial Module ColorConversion
 
         valueText = valueText & item.Mode
 
-        FormHelper.WriteSetting(FormHelper.ConfigSection.Default2, ResourceStrings.GetString(127941), keyName, valueText, True)
+        DpiScaler.WriteSetting(DpiScaler.ConfigScope.Default2, ResourceStrings.GetString(127941), keyName, valueText, True)
         valueText = ""
         keyName = valueText
 
@@ -295,13 +295,13 @@ Partial Module ColorConversion
                     keyName = ResourceStrings.GetString(262569) & Trim(plotNo)
                     ' Palette values are written directly as trimmed text, with no per-entry save
                     ' helper.
-                    FormHelper.WriteSetting(FormHelper.ConfigSection.Default2, ResourceStrings.GetString(532925), keyName, Trim(Tolerances.ColorPalettes.Plots(plotNo)), True)
+                    DpiScaler.WriteSetting(DpiScaler.ConfigScope.Default2, ResourceStrings.GetString(532925), keyName, Trim(Tolerances.ColorPalettes.Plots(plotNo)), True)
                 Next plotNo
 
             Case 2
                 For stepNo = 1 To Tolerances.ColorPalettes.StepCount
                     keyName = ResourceStrings.GetString(532636) & Trim(stepNo)
-                    FormHelper.WriteSetting(FormHelper.ConfigSection.Default2, ResourceStrings.GetString(532925), keyName, Trim(Tolerances.ColorPalettes.Steps(stepNo)), True)
+                    DpiScaler.WriteSetting(DpiScaler.ConfigScope.Default2, ResourceStrings.GetString(532925), keyName, Trim(Tolerances.ColorPalettes.Steps(stepNo)), True)
                 Next stepNo
 
         End Select
@@ -351,6 +351,29 @@ Partial Module ColorConversion
             .Colors(5).Components(1) = CInt(green)
             .Colors(5).Components(2) = CInt(blue)
         End With
+    End Sub
+
+    ''' <summary>Stores one symbol under section/key in its serialized form.</summary>
+    Public Sub SaveSymbol(ByVal section As String, ByVal key As String, ByVal symbol As ChartStructures.SymbolStructure)
+        DpiScaler.WriteSetting(DpiScaler.ConfigScope.Standard, section, key, symbol.SerializeToString, True)
+    End Sub
+
+    ''' <summary>Reads one stored symbol; a missing entry leaves the parser's default symbol.</summary>
+    Public Sub ReadSymbol(ByVal section As String, ByVal key As String, ByRef symbol As ChartStructures.SymbolStructure)
+        symbol.ParseFromString(DpiScaler.ReadSetting(DpiScaler.ConfigScope.Standard, section, key, "", 2000))
+    End Sub
+
+    ''' <summary>Stores one line under section/key in its serialized form.</summary>
+    Public Sub SaveLine(ByVal section As String, ByVal key As String, ByVal line As ChartStructures.LineStructure)
+        DpiScaler.WriteSetting(DpiScaler.ConfigScope.Standard, section, key, line.Serialize, True)
+    End Sub
+
+    Public Sub LoadLine(ByVal section As String, ByVal key As String, ByRef line As ChartStructures.LineStructure)
+        line.Deserialize(DpiScaler.ReadSetting(DpiScaler.ConfigScope.Standard, section, key, "", 2000))
+    End Sub
+
+    Public Sub LoadFill(ByVal section As String, ByVal key As String, ByRef fill As ChartStructures.FillStructure)
+        fill.Deserialize(DpiScaler.ReadSetting(DpiScaler.ConfigScope.Standard, section, key, "", 2000))
     End Sub
 
 End Module
