@@ -387,9 +387,9 @@ Partial Module ReportPrinter
    End Sub
 
    ''' <summary>
-   ''' The value/decimals forms of WriteCell and WriteRecord: each packs its pairs into 1-based
+   ''' The value/decimals forms of WriteCell and WriteRecord: WriteCell packs its pairs into 1-based
    ''' arrays, leaving index 0 empty, and hands them to WriteStyledRow, as the nine- and ten-pair
-   ''' forms do.
+   ''' forms do; WriteRecord writes the same row through WriteCell.
    ''' </summary>
    Sub WriteCell(ByVal value1 As Object, ByVal decimals1 As Integer, ByVal info As PlotData.HeType)
       Dim values(1) As Object
@@ -476,76 +476,31 @@ Partial Module ReportPrinter
    End Sub
 
    Sub WriteRecord(ByVal value1 As Object, ByVal decimals1 As Integer, ByVal info As PlotData.HeType)
-      Dim values(1) As Object
-      Dim decimals(1) As Integer
-      values(1) = value1 : decimals(1) = decimals1
-      WriteStyledRow(values, decimals, info)
+      WriteCell(value1, decimals1, info)
    End Sub
 
    Sub WriteRecord(ByVal value1 As Object, ByVal decimals1 As Integer, ByVal value2 As Object, ByVal decimals2 As Integer, ByVal info As PlotData.HeType)
-      Dim values(2) As Object
-      Dim decimals(2) As Integer
-      values(1) = value1 : decimals(1) = decimals1
-      values(2) = value2 : decimals(2) = decimals2
-      WriteStyledRow(values, decimals, info)
+      WriteCell(value1, decimals1, value2, decimals2, info)
    End Sub
 
    Sub WriteRecord(ByVal value1 As Object, ByVal decimals1 As Integer, ByVal value2 As Object, ByVal decimals2 As Integer, ByVal value3 As Object, ByVal decimals3 As Integer, ByVal info As PlotData.HeType)
-      Dim values(3) As Object
-      Dim decimals(3) As Integer
-      values(1) = value1 : decimals(1) = decimals1
-      values(2) = value2 : decimals(2) = decimals2
-      values(3) = value3 : decimals(3) = decimals3
-      WriteStyledRow(values, decimals, info)
+      WriteCell(value1, decimals1, value2, decimals2, value3, decimals3, info)
    End Sub
 
    Sub WriteRecord(ByVal value1 As Object, ByVal decimals1 As Integer, ByVal value2 As Object, ByVal decimals2 As Integer, ByVal value3 As Object, ByVal decimals3 As Integer, ByVal value4 As Object, ByVal decimals4 As Integer, ByVal info As PlotData.HeType)
-      Dim values(4) As Object
-      Dim decimals(4) As Integer
-      values(1) = value1 : decimals(1) = decimals1
-      values(2) = value2 : decimals(2) = decimals2
-      values(3) = value3 : decimals(3) = decimals3
-      values(4) = value4 : decimals(4) = decimals4
-      WriteStyledRow(values, decimals, info)
+      WriteCell(value1, decimals1, value2, decimals2, value3, decimals3, value4, decimals4, info)
    End Sub
 
    Sub WriteRecord(ByVal value1 As Object, ByVal decimals1 As Integer, ByVal value2 As Object, ByVal decimals2 As Integer, ByVal value3 As Object, ByVal decimals3 As Integer, ByVal value4 As Object, ByVal decimals4 As Integer, ByVal value5 As Object, ByVal decimals5 As Integer, ByVal value6 As Object, ByVal decimals6 As Integer, ByVal info As PlotData.HeType)
-      Dim values(6) As Object
-      Dim decimals(6) As Integer
-      values(1) = value1 : decimals(1) = decimals1
-      values(2) = value2 : decimals(2) = decimals2
-      values(3) = value3 : decimals(3) = decimals3
-      values(4) = value4 : decimals(4) = decimals4
-      values(5) = value5 : decimals(5) = decimals5
-      values(6) = value6 : decimals(6) = decimals6
-      WriteStyledRow(values, decimals, info)
+      WriteCell(value1, decimals1, value2, decimals2, value3, decimals3, value4, decimals4, value5, decimals5, value6, decimals6, info)
    End Sub
 
    Sub WriteRecord(ByVal value1 As Object, ByVal decimals1 As Integer, ByVal value2 As Object, ByVal decimals2 As Integer, ByVal value3 As Object, ByVal decimals3 As Integer, ByVal value4 As Object, ByVal decimals4 As Integer, ByVal value5 As Object, ByVal decimals5 As Integer, ByVal value6 As Object, ByVal decimals6 As Integer, ByVal value7 As Object, ByVal decimals7 As Integer, ByVal info As PlotData.HeType)
-      Dim values(7) As Object
-      Dim decimals(7) As Integer
-      values(1) = value1 : decimals(1) = decimals1
-      values(2) = value2 : decimals(2) = decimals2
-      values(3) = value3 : decimals(3) = decimals3
-      values(4) = value4 : decimals(4) = decimals4
-      values(5) = value5 : decimals(5) = decimals5
-      values(6) = value6 : decimals(6) = decimals6
-      values(7) = value7 : decimals(7) = decimals7
-      WriteStyledRow(values, decimals, info)
+      WriteCell(value1, decimals1, value2, decimals2, value3, decimals3, value4, decimals4, value5, decimals5, value6, decimals6, value7, decimals7, info)
    End Sub
 
    Sub WriteRecord(ByVal value1 As Object, ByVal decimals1 As Integer, ByVal value2 As Object, ByVal decimals2 As Integer, ByVal value3 As Object, ByVal decimals3 As Integer, ByVal value4 As Object, ByVal decimals4 As Integer, ByVal value5 As Object, ByVal decimals5 As Integer, ByVal value6 As Object, ByVal decimals6 As Integer, ByVal value7 As Object, ByVal decimals7 As Integer, ByVal value8 As Object, ByVal decimals8 As Integer, ByVal info As PlotData.HeType)
-      Dim values(8) As Object
-      Dim decimals(8) As Integer
-      values(1) = value1 : decimals(1) = decimals1
-      values(2) = value2 : decimals(2) = decimals2
-      values(3) = value3 : decimals(3) = decimals3
-      values(4) = value4 : decimals(4) = decimals4
-      values(5) = value5 : decimals(5) = decimals5
-      values(6) = value6 : decimals(6) = decimals6
-      values(7) = value7 : decimals(7) = decimals7
-      values(8) = value8 : decimals(8) = decimals8
-      WriteStyledRow(values, decimals, info)
+      WriteCell(value1, decimals1, value2, decimals2, value3, decimals3, value4, decimals4, value5, decimals5, value6, decimals6, value7, decimals7, value8, decimals8, info)
    End Sub
 
 End Module
