@@ -28,6 +28,15 @@ namespace Extreme
             if (val < lower)
                 throw new ArgumentOutOfRangeException(name);
         }
+
+        /// <summary>
+        /// Each index must satisfy lower &lt;= index &lt; upper.
+        /// </summary>
+        public static void CheckIndexRange(int[] indexes, int lower, int upper)
+        {
+            foreach (int index in indexes)
+                InRange(index, lower, upper, "indexes");
+        }
     }
 
     internal static partial class ThrowHelper

@@ -49,7 +49,7 @@ namespace Extreme.Statistics {
                 throw new ArgumentOutOfRangeException("length");
 
             // Each index must lie in [0, length). Duplicates and order are not checked here.
-            ArgumentChecks.CheckIndexRange(indexes, 0, length);
+            ArgumentCheck.CheckIndexRange(indexes, 0, length);
         }
 
         internal Filter(int length, int newLength, int[] indexes, bool avoidClone) {

@@ -63,6 +63,18 @@ namespace Extreme.Statistics.Distributions
         }
 
         /// <summary>
+        /// Returns a histogram with the given bounds whose bins hold the counts expected in a
+        /// sample of <paramref name="totalCount"/> values from the distribution.
+        /// </summary>
+        public Histogram GetExpectedHistogram(double[] bounds, double totalCount)
+        {
+            Histogram histogram = new Histogram(bounds);
+            foreach (HistogramBin bin in histogram.Bins)
+                bin.Value = totalCount * (DistributionFunction(bin.UpperBound) - DistributionFunction(bin.LowerBound));
+            return histogram;
+        }
+
+        /// <summary>
         /// Gets the value at which the distribution function reaches <paramref name="probability"/>.
         /// </summary>
         /// <remarks>Brackets the value by doubling outward from the mean, then bisects.</remarks>
