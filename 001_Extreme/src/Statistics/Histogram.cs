@@ -82,6 +82,16 @@ namespace Extreme.Statistics
                 bins[index].Value += amount;
         }
 
+        /// <summary>Counts each value of the variable that is not missing in its bin.</summary>
+        public void Tabulate(NumericalVariable variable)
+        {
+            if (variable == null)
+                throw new ArgumentNullException("variable");
+            for (int i = 0; i < variable.Length; i++)
+                if (!variable.IsMissing(i))
+                    Increment(variable[i], 1.0);
+        }
+
         /// <summary>Returns the index of the bin that holds <paramref name="value"/>, or -1.</summary>
         private int FindBin(double value)
         {

@@ -56,6 +56,12 @@ namespace Extreme.Statistics.Distributions
             return InverseDistributionFunction(random.NextDouble());
         }
 
+        /// <summary>Gets whether the density is symmetrical about the mean.</summary>
+        public virtual bool IsSymmetrical
+        {
+            get { return false; }
+        }
+
         /// <summary>Gets the range outside which the probability density is zero.</summary>
         public virtual Interval Support
         {

@@ -41,6 +41,9 @@ namespace Extreme.Statistics.Distributions
         public override double Variance { get { return standardDeviation * standardDeviation; } }
         public override double StandardDeviation { get { return standardDeviation; } }
         public override double Skewness { get { return 0.0; } }
+
+        /// <summary>Gets whether the density is symmetrical about the mean: it is.</summary>
+        public override bool IsSymmetrical { get { return true; } }
         public override double Kurtosis { get { return 0.0; } }
 
         public override double ProbabilityDensityFunction(double x)

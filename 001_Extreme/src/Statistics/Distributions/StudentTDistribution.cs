@@ -41,6 +41,9 @@ namespace Extreme.Statistics.Distributions
             }
         }
         public override double Skewness { get { return degreesOfFreedom > 3 ? 0.0 : Double.NaN; } }
+
+        /// <summary>Gets whether the density is symmetrical about zero: it is.</summary>
+        public override bool IsSymmetrical { get { return true; } }
         public override double Kurtosis
         {
             get { return degreesOfFreedom > 4 ? 6.0 / (degreesOfFreedom - 4) : Double.NaN; }

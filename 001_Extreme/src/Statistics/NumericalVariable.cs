@@ -1,0 +1,316 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+
+namespace Extreme.Statistics
+{
+    /// <summary>
+    /// A variable whose values are real numbers; a missing value is stored as NaN.
+    /// </summary>
+    [Serializable]
+    public class NumericalVariable : Variable
+    {
+        private List<double> values;
+
+        /// <summary>Initializes a variable with the given values.</summary>
+        public NumericalVariable(double[] data) : this(null, data) { }
+
+        /// <summary>Initializes a variable with the given name and values.</summary>
+        public NumericalVariable(string name, double[] data) : this(name, data, false) { }
+
+        /// <summary>
+        /// Initializes a variable with the given name and values; the values are always copied,
+        /// so <paramref name="reuseData"/> only tells that the caller hands over its array.
+        /// </summary>
+        public NumericalVariable(string name, double[] data, bool reuseData) : base(name)
+        {
+            if (data == null)
+                throw new ArgumentNullException("data");
+            values = new List<double>(data);
+        }
+
+        /// <summary>Initializes a view of another variable's values through a filter.</summary>
+        private NumericalVariable(NumericalVariable source, Filter filter) : base(source.Name)
+        {
+            values = source.values;
+            Filter = filter;
+        }
+
+        #region Variable members
+
+        public override int CountMissing
+        {
+            get
+            {
+                int count = 0;
+                for (int i = 0; i < Length; i++)
+                    if (double.IsNaN(this[i])) count++;
+                return count;
+            }
+        }
+
+        public override int CountValid
+        {
+            get { return Length - CountMissing; }
+        }
+
+        public override int UnfilteredLength
+        {
+            get { return values.Count; }
+        }
+
+        public override Variable Clone()
+        {
+            NumericalVariable clone = new NumericalVariable(Name, ToArray(), true);
+            clone.Description = Description;
+            clone.FormatString = FormatString;
+            return clone;
+        }
+
+        /// <summary>
+        /// Returns a view of the values that the filter selects, in its order; the filter runs
+        /// over the positions of this variable as it is filtered now.
+        /// </summary>
+        public override Variable CreateView(Filter filter)
+        {
+            if (filter == null)
+                throw new ArgumentNullException("filter");
+            if (filter.Length != Length)
+                throw new ArgumentException(StringResources.GetString("filterSameLength"));
+            int[] rows = new int[filter.FilteredLength];
+            for (int i = 0; i < rows.Length; i++)
+                rows[i] = Filter == null ? filter[i] : Filter[filter[i]];
+            return new NumericalVariable(this, new Filter(UnfilteredLength, rows.Length, rows, true));
+        }
+
+        public override CategoricalVariable ToCategoricalVariable()
+        {
+            return new CategoricalVariable(Name, ToObjectArray());
+        }
+
+        /// <summary>Gets the value that stands for a missing value: NaN; it cannot be changed.</summary>
+        public override object MissingValue
+        {
+            get { return double.NaN; }
+            set { throw new NotSupportedException(); }
+        }
+
+        public override bool IsMissing(int index)
+        {
+            return double.IsNaN(this[index]);
+        }
+
+        public override void Clear()
+        {
+            values.Clear();
+            ResetCalculations();
+        }
+
+        public override void Insert(int index, object value)
+        {
+            values.Insert(index, Convert.ToDouble(value));
+            ResetCalculations();
+        }
+
+        public override void RemoveAt(int index)
+        {
+            values.RemoveAt(index);
+            ResetCalculations();
+        }
+
+        public override object GetValueUnfiltered(int index)
+        {
+            return values[index];
+        }
+
+        public override void SetValueUnfiltered(object value, int index)
+        {
+            values[index] = value == null ? double.NaN : Convert.ToDouble(value);
+            ResetCalculations();
+        }
+
+        public override IEnumerator GetEnumerator()
+        {
+            for (int i = 0; i < Length; i++)
+                yield return this[i];
+        }
+
+        public override bool IsSortable
+        {
+            get { return true; }
+        }
+
+        /// <summary>Compares two unfiltered rows; a missing value sorts below every other.</summary>
+        public override int Compare(int x, int y)
+        {
+            double a = values[x], b = values[y];
+            if (double.IsNaN(a)) return double.IsNaN(b) ? 0 : -1;
+            if (double.IsNaN(b)) return 1;
+            return a.CompareTo(b);
+        }
+
+        #endregion
+
+        #region Statistics
+
+        /// <summary>Gets the mean of the values that are not missing.</summary>
+        public double Mean
+        {
+            get
+            {
+                double[] data = GetValidValues();
+                if (data.Length == 0)
+                    return double.NaN;
+                double sum = 0.0;
+                foreach (double x in data)
+                    sum += x;
+                return sum / data.Length;
+            }
+        }
+
+        /// <summary>Gets the sample variance (divided by n - 1) of the values that are not missing.</summary>
+        public double Variance
+        {
+            get
+            {
+                double[] data = GetValidValues();
+                if (data.Length == 0)
+                    return double.NaN;
+                if (data.Length == 1)
+                    return double.PositiveInfinity;
+                double mean = Mean, sum = 0.0;
+                foreach (double x in data)
+                    sum += (x - mean) * (x - mean);
+                return sum / (data.Length - 1);
+            }
+        }
+
+        /// <summary>Gets the sample standard deviation of the values that are not missing.</summary>
+        public double StandardDeviation
+        {
+            get { return Math.Sqrt(Variance); }
+        }
+
+        /// <summary>Gets the median of the values that are not missing.</summary>
+        public double Median
+        {
+            get
+            {
+                double[] data = GetValidValues();
+                if (data.Length == 0)
+                    return double.NaN;
+                Array.Sort(data);
+                int middle = data.Length / 2;
+                return (data.Length & 1) == 0 ? (data[middle - 1] + data[middle]) / 2 : data[middle];
+            }
+        }
+
+        /// <summary>
+        /// Returns the mean of the values that are not missing, less <paramref name="percent"/>
+        /// percent of them split between the two ends of the sorted values.
+        /// </summary>
+        public double GetTrimmedMean(double percent)
+        {
+            if (percent <= 0d)
+                return Mean;
+            if (percent >= 100d)
+                return Median;
+            double[] data = GetValidValues();
+            int kept = (int)(data.Length * (1d - percent / 100d));
+            if (kept == 0)
+                return double.NaN;
+            Array.Sort(data);
+            int start = (data.Length - kept) / 2;
+            double sum = 0d;
+            for (int i = 0; i < kept; i++)
+                sum += data[start + i];
+            return sum / kept;
+        }
+
+        /// <summary>
+        /// Splits the values by the levels of <paramref name="groups"/>: element i holds, in
+        /// order, the values whose group is level i of its scale.
+        /// </summary>
+        public NumericalVariable[] GroupBy(CategoricalVariable groups)
+        {
+            if (groups == null)
+                throw new ArgumentNullException("groups");
+            if (groups.Length != Length)
+                throw new Extreme.Mathematics.DimensionMismatchException(Extreme.Mathematics.DimensionType.Length, "this", Extreme.Mathematics.DimensionType.Length, "groups");
+            List<double>[] parts = new List<double>[groups.Scale.Count];
+            for (int level = 0; level < parts.Length; level++)
+                parts[level] = new List<double>();
+            for (int i = 0; i < Length; i++)
+            {
+                int level = groups.GetLevelIndex(i);
+                if (level >= 0)
+                    parts[level].Add(this[i]);
+            }
+            NumericalVariable[] result = new NumericalVariable[parts.Length];
+            for (int level = 0; level < parts.Length; level++)
+                result[level] = new NumericalVariable(Convert.ToString(groups.Scale[level]), parts[level].ToArray(), true);
+            return result;
+        }
+
+        /// <summary>Copies the values, in order, into <paramref name="array"/> from <paramref name="index"/> on.</summary>
+        public void CopyTo(double[] array, int index)
+        {
+            if (array == null)
+                throw new ArgumentNullException("array");
+            if (index < 0 || index + Length > array.Length)
+                throw new ArgumentOutOfRangeException("index");
+            for (int i = 0; i < Length; i++)
+                array[index + i] = this[i];
+        }
+
+        /// <summary>Returns the differences of the values at each position.</summary>
+        public static NumericalVariable operator -(NumericalVariable variable1, NumericalVariable variable2)
+        {
+            if (variable1 == null)
+                throw new ArgumentNullException("variable1");
+            if (variable2 == null)
+                throw new ArgumentNullException("variable2");
+            if (variable1.Length != variable2.Length)
+                throw new Extreme.Mathematics.DimensionMismatchException(Extreme.Mathematics.DimensionType.Length, "variable1", Extreme.Mathematics.DimensionType.Length, "variable2");
+            double[] difference = new double[variable1.Length];
+            for (int i = 0; i < difference.Length; i++)
+                difference[i] = variable1[i] - variable2[i];
+            return new NumericalVariable(null, difference, true);
+        }
+
+        private double[] GetValidValues()
+        {
+            List<double> valid = new List<double>(Length);
+            for (int i = 0; i < Length; i++)
+                if (!double.IsNaN(this[i]))
+                    valid.Add(this[i]);
+            return valid.ToArray();
+        }
+
+        #endregion
+
+        /// <summary>Gets or sets the value at a position of the filtered, sorted variable.</summary>
+        public double this[int index]
+        {
+            get { return values[Filter == null ? index : Filter[index]]; }
+            set { SetValue(value, index); }
+        }
+
+        /// <summary>Returns the values in their filtered, sorted order.</summary>
+        public new double[] ToArray()
+        {
+            double[] result = new double[Length];
+            for (int i = 0; i < result.Length; i++)
+                result[i] = this[i];
+            return result;
+        }
+
+        private object[] ToObjectArray()
+        {
+            object[] result = new object[Length];
+            for (int i = 0; i < result.Length; i++)
+                result[i] = this[i];
+            return result;
+        }
+    }
+}
