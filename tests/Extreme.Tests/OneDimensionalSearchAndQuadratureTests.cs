@@ -50,3 +50,17 @@ public class OneDimensionalSearchAndQuadratureTests
         Assert.Equal(1.0, integrator.Integrate(x => 1 / (x * x), double.NegativeInfinity, -1), 9);
     }
 }
+
+public class AlgorithmToleranceTests
+{
+    [Fact]
+    public void IntervalWithinRelativeToleranceScalesWithTheBounds()
+    {
+        // Relative: |2 (b - a)| <= (|a| + |b|) * tolerance.
+        var algorithm = new BrentOptimizer();
+        algorithm.ConvergenceCriterion = ConvergenceCriterion.WithinRelativeTolerance;
+        algorithm.RelativeTolerance = 1e-3;
+        Assert.True(Extreme.Mathematics.Algorithms.AlgorithmHelper.IsIntervalWithinTolerance(algorithm, 1000, 1000.5));
+        Assert.False(Extreme.Mathematics.Algorithms.AlgorithmHelper.IsIntervalWithinTolerance(algorithm, 1, 1.5));
+    }
+}

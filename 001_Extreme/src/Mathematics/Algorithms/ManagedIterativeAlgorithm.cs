@@ -9,7 +9,7 @@ namespace Extreme.Mathematics.Algorithms
     /// algorithm reports its own end, or a limit is reached.
     /// </summary>
     /// <typeparam name="T">The type of the result.</typeparam>
-    public abstract class ManagedIterativeAlgorithm<T>
+    public abstract class ManagedIterativeAlgorithm<T> : IterativeAlgorithm
     {
         private readonly List<SimpleConvergenceTest> convergenceTests = new List<SimpleConvergenceTest>();
         private SolutionReport<T> solutionReport;
@@ -43,7 +43,7 @@ namespace Extreme.Mathematics.Algorithms
         }
 
         /// <summary>Gets or sets the maximum number of iterations.</summary>
-        public int MaxIterations
+        public override int MaxIterations
         {
             get { return maxIterations; }
             set
@@ -67,7 +67,7 @@ namespace Extreme.Mathematics.Algorithms
         }
 
         /// <summary>Gets the number of iterations of the last run.</summary>
-        public int IterationsNeeded
+        public override int IterationsNeeded
         {
             get { return iterationsNeeded; }
         }
