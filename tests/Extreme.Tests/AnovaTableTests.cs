@@ -8,7 +8,7 @@ public class AnovaTableTests
     {
         // Two terms of 1 df with SS 30 and 50, error SS 20 on 10 df: the complete model has
         // 2 df, MS 40, F = 40 / 2 = 20, and for F(2, 10) P(F > f) = (1 + 2f/10)^-5 = 5^-5.
-        var table = new AnovaTable(2);
+        var table = new AnovaTable(4);
         table[0] = new AnovaModelRow(table, "a", 1, 30);
         table[1] = new AnovaModelRow(table, "b", 1, 50);
         table[0] = new AnovaRow(table, "error", 10, 20, AnovaRowType.Error);

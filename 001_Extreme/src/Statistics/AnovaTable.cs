@@ -14,12 +14,15 @@ namespace Extreme.Statistics
         private AnovaRow errorRow;
         private AnovaRow totalRow;
 
-        /// <summary>Initializes a table with the given number of model rows.</summary>
-        public AnovaTable(int modelRowCount)
+        /// <summary>
+        /// Initializes a table with the given number of rows: the model rows, then the error and
+        /// the total row.
+        /// </summary>
+        public AnovaTable(int rowCount)
         {
-            if (modelRowCount < 0)
-                throw new ArgumentOutOfRangeException("modelRowCount");
-            modelRows = new AnovaModelRow[modelRowCount];
+            if (rowCount < 2)
+                throw new ArgumentOutOfRangeException("rowCount");
+            modelRows = new AnovaModelRow[rowCount - 2];
         }
 
         /// <summary>
