@@ -146,7 +146,7 @@ Partial Module BootstrapLimits
         Next j2
     End Sub
 
-    Public Sub ComputeTwoSampleTest(ByRef g1 As TestResultTypes.MeanType, ByRef g2 As TestResultTypes.MeanType, ByRef ttest2 As TestResultTypes.Ttest2Type)
+    Public Sub ComputeTwoSampleTest(ByRef g1 As TestResultTypes.MeanType, ByRef g2 As TestResultTypes.MeanType, ByRef ttest2 As TestResultTypes.Ttest2TwoMeansType)
 
         ' 1 means the F-test was not run. It stays 1 on every early exit; 2 means accepted and 3
         ' means rejected at Equal.Alpha.
