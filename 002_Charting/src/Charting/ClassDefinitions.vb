@@ -1,5 +1,5 @@
 Namespace Charting
-Module NormalityTests
+Partial Module NormalityTests
 <System.Serializable()> _
 Public Structure NormTestType ': ICloneable
     Implements ICloneable
