@@ -3,7 +3,7 @@ Option Explicit On
 Option Compare Binary
 Imports Charting.Statistics
 Namespace Charting
-Module CoxRegression
+Partial Module CoxRegression
 <System.Serializable()> _
 Public Structure CoxModelType ': ICloneable
     Implements ICloneable

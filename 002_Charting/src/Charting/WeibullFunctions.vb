@@ -395,7 +395,7 @@ Partial Module WeibullFunctions
 						Delta = (Value - Means(I)) / NumPts
 						Factor = (NumPts - 1) * Delta
 						For K = I To NumCoeff
-							PlotCalculations.CalcAddress(K, I, Addr)
+							PlotCalculations.GetPackedIndex(K, I, Addr)
 							A(Addr) = A(Addr) + Factor * (Array1(K) - Means(K))
 						Next K
 					Else
@@ -411,10 +411,10 @@ Partial Module WeibullFunctions
 			Exit Sub
 		End If
 		Diag = NumCoeff
-		PlotCalculations.CalcAddress(NumCoeff, Diag, LastAddr)
+		PlotCalculations.GetPackedIndex(NumCoeff, Diag, LastAddr)
 		For I = 1 To NumCoeff
 			Diag = I
-			PlotCalculations.CalcAddress(I, Diag, Addr)
+			PlotCalculations.GetPackedIndex(I, Diag, Addr)
 			' Each diagonal is a centered sum of squares, so a power of X, or Y, with no spread
 			' ends the fit.
 			If A(Addr) < ReportSettings.Tolerance Then
@@ -433,17 +433,17 @@ Partial Module WeibullFunctions
 			KLast = K - 1
 			For J = 1 To KLast
 				Diag = J
-				PlotCalculations.CalcAddress(J, Diag, ColDiag)
+				PlotCalculations.GetPackedIndex(J, Diag, ColDiag)
 				If Work(ColDiag) <= ReportSettings.Tolerance Then
 					Work(ColDiag) = 0
 					Ratio = 0
 				Else
-					PlotCalculations.CalcAddress(K, J, PivotAddr)
+					PlotCalculations.GetPackedIndex(K, J, PivotAddr)
 					Ratio = Work(PivotAddr) / Work(ColDiag)
 				End If
 				For I = K To NumCoeff
-					PlotCalculations.CalcAddress(I, K, Addr)
-					PlotCalculations.CalcAddress(I, J, Addr2)
+					PlotCalculations.GetPackedIndex(I, K, Addr)
+					PlotCalculations.GetPackedIndex(I, J, Addr2)
 					Work(Addr) = Work(Addr) - Work(Addr2) * Ratio
 				Next I
 			Next J
@@ -452,17 +452,17 @@ Partial Module WeibullFunctions
 		'------Back substitution for the coefficients
 		For I = PolyOrder To 1 Step -1
 			Diag = I
-			PlotCalculations.CalcAddress(I, Diag, RowDiag)
+			PlotCalculations.GetPackedIndex(I, Diag, RowDiag)
 			C(I) = 0
 			If Work(RowDiag) <= ReportSettings.Tolerance Then
 				Work(RowDiag) = 0
 			Else
-				PlotCalculations.CalcAddress(NumCoeff, I, Addr)
+				PlotCalculations.GetPackedIndex(NumCoeff, I, Addr)
 				C(I) = Work(Addr) / Work(RowDiag)
 				If I <> PolyOrder Then
 					Start = I + 1
 					For K = Start To PolyOrder
-						PlotCalculations.CalcAddress(K, I, Addr)
+						PlotCalculations.GetPackedIndex(K, I, Addr)
 						C(I) = C(I) - C(K) * Work(Addr) / Work(RowDiag)
 					Next K
 				End If
