@@ -1,0 +1,44 @@
+Imports Charting
+
+Public Class StatisticsModulesTests
+    <Fact>
+    Public Sub BurgEstimateOfAnAR1Coefficient()
+        ' Series 1, 2, 3: k = 2·(2·1 + 3·2) / (2² + 3² + 1² + 2²) = 16/18, stored with the sign of
+        ' x(t) + a·x(t-1); the variance 14/3 shrinks by 1 - k².
+        Dim series() As Double = {0, 1, 2, 3}
+        Dim coefficients(1) As Double
+        Dim variance As Double
+        Dim errorFlag As Integer
+        LinearPredictor.LevinsonDurbinRecursion(3, 1, series, variance, coefficients, errorFlag)
+        Assert.Equal(0, errorFlag)
+        Assert.Equal(-16.0 / 18.0, coefficients(1), 12)
+        Assert.Equal(14.0 / 3.0 * (1 - (16.0 / 18.0) ^ 2), variance, 12)
+    End Sub
+
+    <Fact>
+    Public Sub CholeskyFactorOfATwoByTwoMatrix()
+        ' [[4, 2], [2, 5]] = U'U with U = [[2, 1], [0, 2]].
+        Dim m(2, 2) As Double
+        m(1, 1) = 4 : m(1, 2) = 2 : m(2, 1) = 2 : m(2, 2) = 5
+        Dim singular As Integer
+        MatrixAlgorithms.Cholesky(m, 2, singular)
+        Assert.Equal(0, singular)
+        Assert.Equal(2.0, m(1, 1), 12)
+        Assert.Equal(1.0, m(1, 2), 12)
+        Assert.Equal(2.0, m(2, 2), 12)
+    End Sub
+
+    <Fact>
+    Public Sub SurvivalVarianceTermsAtOneEventTime()
+        ' 2 events among 10 at risk: 2/10² (Poisson), 2·8/10³ (binomial), 2·8/(9·10²) (Greenwood form).
+        Dim e As Double = 0
+        KaplanMeierAnalysis.AccumulateSeriesTerm(0, e, 2, 10)
+        Assert.Equal(0.02, e, 12)
+        e = 0
+        KaplanMeierAnalysis.AccumulateSeriesTerm(1, e, 2, 10)
+        Assert.Equal(0.016, e, 12)
+        e = 0
+        KaplanMeierAnalysis.AccumulateSeriesTerm(2, e, 2, 10)
+        Assert.Equal(16.0 / 900.0, e, 12)
+    End Sub
+End Class
