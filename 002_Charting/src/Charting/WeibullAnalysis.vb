@@ -328,7 +328,7 @@ Namespace Charting
 
             NumRows = ExportHelpers.GetLastDataRow()
             ' Row is sized for every row in the data and trimmed to the rows kept at the end.
-            ArrayHelper2.AllocateRows(NumRows, Row)
+            ArrayHelper2.DimWeibullTable(NumRows, Row)
 
             lpp.NumGroups = 0
             ' lp grows in blocks of 10 group values, and slot 0 is unused.

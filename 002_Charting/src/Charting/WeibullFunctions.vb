@@ -926,7 +926,7 @@ Partial Module WeibullFunctions
 			Weib.Depth = -1.7E+308
 		End If
 		'--Initialize the arrays, then collect the rows of this group
-		ArrayHelper2.InitializeRows(NumRows, Group)
+		ArrayHelper2.DimWeibullTable(NumRows, Group)
 		For M = 1 To NumRows
 			If Data(M).GroupNum = GroupNum Then
 				N = N + 1

@@ -166,8 +166,8 @@ Namespace Charting
 			settings.ShowPoints = 0
 			AppHelpers.Tick()
 			ReDim settings.Groups(settings.ShowAxis)
-			ArrayHelper2.SetWeibullGroup(settings.Groups(0).wPP)
-			ArrayHelper2.SetWeibullGroup(settings.Groups(0).wMLE)
+			ArrayHelper2.InitParms(settings.Groups(0).wPP)
+			ArrayHelper2.InitParms(settings.Groups(0).wMLE)
 
 			Dim censor As Integer
 			Dim count As Double, total As Double
