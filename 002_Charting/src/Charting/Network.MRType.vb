@@ -149,6 +149,7 @@ Partial Module Network
         Public IC(,) As Integer
         Public Status() As Integer
         Public PD() As StatisticalRecords.PoisSSDetType
+        Public PS() As StatisticalRecords.PoisSSSumType
         Public MC As Integer
         Public MCY As Integer
         Public MaxRIndex As Integer
@@ -203,6 +204,7 @@ Partial Module Network
             If IC IsNot Nothing Then copy.IC = DirectCast(IC.Clone(), Integer(,))
             If Status IsNot Nothing Then copy.Status = DirectCast(Status.Clone(), Integer())
             If PD IsNot Nothing Then copy.PD = DirectCast(PD.Clone(), StatisticalRecords.PoisSSDetType())
+            If PS IsNot Nothing Then copy.PS = DirectCast(PS.Clone(), StatisticalRecords.PoisSSSumType())
             CloneRecords(copy)
             Return copy
         End Function

@@ -304,7 +304,7 @@ Module RegressionCalculations
             .BuiltFlag = 0
             .Warning = ""
             .Mat.AX = New Double(.MaxRIndex, .MaxCIndex) {}
-            .Mat.A = New Double(.MaxRIndex, .MaxCIndex) {} 'array for original matrix 
+            .Mat.AMatrix = New Double(.MaxRIndex, .MaxCIndex) {} 'array for original matrix 
             .Mat.C = New Double(.MaxRIndex, .MaxCIndex) {}
             .Mat.XX = New Double(.MaxRIndex, .MaxCIndex) {} 'corrected sums matrix
 
@@ -331,7 +331,7 @@ Module RegressionCalculations
             .Mat.IncSeqSS = New Double(.MC) {}
             .Mat.LastSS = New Double(.MC) {}
 
-            .Mat.vif = New Double(.MC) {}
+            .Mat.VarianceInflation = New Double(.MC) {}
 
             .N = 0
             .SumWeights = 0.0#

@@ -41,7 +41,7 @@ Partial Module RegressionEngine
                     regression.Status(N) = 1
                     sub_temp2.Mdl.Terms(N).Active = 1
                     'try adding a term
-                    UpdateActiveIndex(regression, sub_temp2)
+                    BuildActiveIndex(regression, sub_temp2)
                     ' Each trial needs fresh matrices because ComputeR2 overwrites AMatrix.
                     sub_temp2.Mat = CType(regression.Mat.Clone, RegressionTypes.MRMatType)
                     sub_temp2.R2 = ComputeR2(regression, sub_temp2, panel)
@@ -88,7 +88,7 @@ Partial Module RegressionEngine
                                 If ModelFitter.IsTermAddable(X, regression.Hierarchical, regression.Mdl, regression.Status) = 1 And X <> N Then
                                     regression.Status(X) = 1
                                     sub_temp2.Mdl.Terms(X).Active = 1
-                                    UpdateActiveIndex(regression, sub_temp2)
+                                    BuildActiveIndex(regression, sub_temp2)
                                     sub_temp2.Mat = CType(regression.Mat.Clone, RegressionTypes.MRMatType)
                                     sub_temp2.R2 = ComputeR2(regression, sub_temp2, panel)
                                     If LogLikelihood < sub_temp2.R2 Then

@@ -21,7 +21,7 @@ Module RobustRegressionModule
         d.Warning = ""
 
         ReDim d.Mat.AX(d.MaxRIndex, d.MaxCIndex)
-        ReDim d.Mat.A(d.MaxRIndex, d.MaxCIndex)
+        ReDim d.Mat.AMatrix(d.MaxRIndex, d.MaxCIndex)
         ReDim d.Mat.C(d.MaxRIndex, d.MaxCIndex)
         ReDim d.Mat.XX(d.MaxRIndex, d.MaxCIndex)
 
@@ -42,7 +42,7 @@ Module RobustRegressionModule
         ReDim d.Mat.PartialCorr(d.MC)
         ReDim d.Mat.IncSeqSS(d.MC)
         ReDim d.Mat.LastSS(d.MC)
-        ReDim d.Mat.vif(d.MC)
+        ReDim d.Mat.VarianceInflation(d.MC)
 
         ' Initialize counters
         d.N = 0
