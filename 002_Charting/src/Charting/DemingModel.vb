@@ -257,13 +257,13 @@ Partial Module DemingModel
         Public SYY As Double
         Public DetXY As Double
         Public t2 As Double
-        Public MaxHat As Double
-        Public MaxResid As Double
-        Public MaxStdResid As Double
-        Public MaxRstudent As Double
-        Public MaxDffits As Double
-        Public MaxCooksD As Double
-        Public MaxDFBeta As Double
+        Public MaxHat As Statistics.MinMaxType
+        Public MaxResid As Statistics.MinMaxType
+        Public MaxStdResid As Statistics.MinMaxType
+        Public MaxRstudent As Statistics.MinMaxType
+        Public MaxDffits As Statistics.MinMaxType
+        Public MaxCooksD As Statistics.MinMaxType
+        Public MaxDFBeta As Statistics.MinMaxType
         Public ProbRand As Double
         Public ProbRandN As Double
         Public NXVals As Double
