@@ -31,11 +31,16 @@ Partial Module Context
     End Structure
 
     ''' <summary>
-    ''' One locus of an individual: the allele it holds and whether it is missing.
+    ''' One locus of an individual: the allele it holds and whether it is missing. The
+    ''' multivariate routines keep one per data row: its database row (obsIndex), its missing
+    ''' count (n_missing_skip_row) and its robust weight.
     ''' </summary>
     Public Structure DataRecord
         Public AlleleIndex As Integer
         Public MissingState As Integer
+        Public obsIndex As Integer
+        Public n_missing_skip_row As Integer
+        Public weight As Double
     End Structure
 
     ''' <summary>

@@ -14,6 +14,7 @@ Partial Module TestResultTypes
         Public eigen_sum As Double
         Public factor_method As Integer
         Public factor_selection_method As Integer
+        Public factor_selection_value As Double
         Public Finished As Integer
         Public GrandTotal As Double
         Public icol_var As Integer
