@@ -177,17 +177,17 @@ Partial Module ColorConversion
 
         Dim valueText As String
         valueText = ""
-        ' The record is one string: the ten values, then the ten X positions, each followed by
-        ' separator 76844, then Mode last, giving 21 fields. Readers must split it in that order.
+        ' The record is one string: the ten variable numbers, then the ten colors, each followed by
+        ' separator 76844, then the style number last, giving 21 fields. Readers must split it in that order.
         For index = 1 To 10
-            valueText = valueText & item.Values(index) & ResourceStrings.GetString(76844)
+            valueText = valueText & item.VariableNumbers(index) & ResourceStrings.GetString(76844)
         Next index
 
         For index = 1 To 10
-            valueText = valueText & item.Positions(index).X & ResourceStrings.GetString(76844)
+            valueText = valueText & item.ItemColors(index).ExtraValue & ResourceStrings.GetString(76844)
         Next index
 
-        valueText = valueText & item.Mode
+        valueText = valueText & item.StyleNumber
 
         DpiScaler.WriteSetting(DpiScaler.ConfigScope.Default2, ResourceStrings.GetString(127941), keyName, valueText, True)
         valueText = ""
