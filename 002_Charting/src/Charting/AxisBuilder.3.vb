@@ -69,11 +69,11 @@ Partial Module AxisBuilder
             Dim ZVal As Double = CDbl(Data.XYZData(Row).Z)
 
             ' Check to see if data point is in the area selected
-            If GeometryUtil.IsInRange(XVal, Xmin, Xmax) = False Then InArea = False
+            If AxisRangeCalculator.IsWithin(XVal, Xmin, Xmax) = False Then InArea = False
             ' A point is kept only if X, Y and Z all lie inside their axis ranges. A dropped point
             ' also gets no residual line and no projection lines.
-            If GeometryUtil.IsInRange(Val, Ymin, Ymax) = False Then InArea = False
-            If GeometryUtil.IsInRange(ZVal, Zmin, Zmax) = False Then InArea = False
+            If AxisRangeCalculator.IsWithin(Val, Ymin, Ymax) = False Then InArea = False
+            If AxisRangeCalculator.IsWithin(ZVal, Zmin, Zmax) = False Then InArea = False
 
             If InArea = True Then
                 ' Values, XValues and ZValues are parallel lists. All three must grow together,
@@ -104,7 +104,7 @@ Partial Module AxisBuilder
                                                       + (ZVal * ZVal * MeanPlanes(Group).Coefficients(6))
 
                             ' See if the line moves away from the area selected
-                            If GeometryUtil.IsInRange(Predicted, Ymin, Ymax) = False Then
+                            If AxisRangeCalculator.IsWithin(Predicted, Ymin, Ymax) = False Then
                                 CallByName(Chart.Axes(0), StringTable2.GetText(535949), CallType.Let, CType(1, AxisClipMode))
                                 CallByName(Chart.Axes(1), StringTable2.GetText(535949), CallType.Let, CType(1, AxisClipMode))
                             End If

@@ -72,7 +72,7 @@ Namespace Charting
                                 'Check to see if the Data points in the Reg Plane
                                 'are within the Plot Bounds.
                                 'IF NOT then change the clip mode of the axes
-                                If GeometryUtil.IsWithinBounds(datzval, XMin, XMax) = False Then
+                                If AxisRangeCalculator.IsWithin(datzval, XMin, XMax) = False Then
                                     ' Once any grid value falls outside the range, axes 0 and 1
                                     ' get this clip mode. Nothing in this sub sets it back, so it
                                     ' stays for all later points and groups.

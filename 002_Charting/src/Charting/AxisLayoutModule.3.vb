@@ -120,8 +120,8 @@ Partial Module AxisLayoutModule
                         With lineData(0).Groups(grp).XYData(idx)
                             If .XYInBounds Then
                                 ' Axis(2) scales X and Axis(0) scales Y throughout this module.
-                                Dim x0 As Double = AxisRangeCalculator.ScaleValue(.X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-                                Dim y0 As Double = AxisRangeCalculator.ScaleValue(.Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+                                Dim x0 As Double = AxisRangeCalculator.TransformValue(.X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+                                Dim y0 As Double = AxisRangeCalculator.TransformValue(.Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
                                 ' A point is skipped when either scaled coordinate equals
                                 ' -1.7E+308.
                                 If x0 <> -1.7E+308 And y0 <> -1.7E+308 Then
@@ -154,7 +154,7 @@ Partial Module AxisLayoutModule
                         If idx Mod 1000 = 0 Then If worker.CancellationPending Then Exit Sub
                         With lineData(1).Groups(grp).XYData(idx)
                             ' X is scaled once per point and shared by both records.
-                            Dim x0 As Double = AxisRangeCalculator.ScaleValue(.X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+                            Dim x0 As Double = AxisRangeCalculator.TransformValue(.X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
                             For rec = 1 To numRecords
                                 Dim oOC As Boolean, oINB As Boolean, y0 As Double
                                 Select Case plot.DataType
@@ -162,16 +162,16 @@ Partial Module AxisLayoutModule
                                         If rec = 1 Then
                                             oOC = .LowerOutofControl
                                             oINB = .LowerInBounds
-                                            y0 = AxisRangeCalculator.ScaleValue(.Lower, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+                                            y0 = AxisRangeCalculator.TransformValue(.Lower, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
                                         Else
                                             oOC = .UpperOutofControl
                                             oINB = .UpperInBounds
-                                            y0 = AxisRangeCalculator.ScaleValue(.Upper, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+                                            y0 = AxisRangeCalculator.TransformValue(.Upper, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
                                         End If
                                     Case Else
                                         oOC = .XYOutofControl
                                         oINB = .XYInBounds
-                                        y0 = AxisRangeCalculator.ScaleValue(.Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+                                        y0 = AxisRangeCalculator.TransformValue(.Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
                                 End Select
                                 If x0 <> -1.7E+308 And y0 <> -1.7E+308 Then
                                     ' Symbols and both labels are drawn only for in-bounds values.
@@ -324,8 +324,8 @@ Partial Module AxisLayoutModule
                 If .Active * .Valid Then
                     ' The plot-area test uses the unscaled location, before axis scaling.
                     If LineRenderer.IsInPlotArea(CDbl(.LocationX), CDbl(.LocationY), plot.Meta) Then
-                        Dim x0 As Double = AxisRangeCalculator.ScaleValue(CDbl(plot.ExtraSymbols.Ref(symbolIndex).LocationX), plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-                        Dim y0 As Double = AxisRangeCalculator.ScaleValue(CDbl(plot.ExtraSymbols.Ref(symbolIndex).LocationY), plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+                        Dim x0 As Double = AxisRangeCalculator.TransformValue(CDbl(plot.ExtraSymbols.Ref(symbolIndex).LocationX), plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+                        Dim y0 As Double = AxisRangeCalculator.TransformValue(CDbl(plot.ExtraSymbols.Ref(symbolIndex).LocationY), plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
                         ' Pixel positions are held as Integer here, so extra symbols land on whole
                         ' pixels.
                         Dim x As Integer = AxisGeometry.ToPixel(x0, x0, plot.Axis(2).Intercept, plot.Axis(2).Slope)

@@ -65,7 +65,7 @@ XXX:
                         ' Vertical room for a tilted label is the width times cos(90 - |rotation|)
                         ' plus half the height times sin(90 - |rotation|). For rotation 30, width
                         ' 40 and height 10: Angle is 60, so 40 × 0.5 + 5 × 0.866 ≈ 24.3.
-                        d.Meta.AxisLoc(2) += .Ref.LabWidth * GeometryUtil.CosD(Angle) + .Ref.LabHeight / 2 * GeometryUtil.SinD(Angle)
+                        d.Meta.AxisLoc(2) += .Ref.LabWidth * GeometryUtil.CosDegrees(Angle) + .Ref.LabHeight / 2 * GeometryUtil.SinDegrees(Angle)
                     End If
                     d.Meta.AxisLoc(2) += .Ref.Label.MarginAbove(.Ref.Label.LayType) + .Ref.Label.MarginBelow(.Ref.Label.LayType)
                 End If
@@ -134,7 +134,7 @@ XXX:
                         TopLoc += .Ref.LabHeight
                     Else
                         Angle = 90 - Math.Abs(.Ref.Label.Rotation(.Ref.Label.LayType))
-                        TopLoc += .Ref.LabWidth * GeometryUtil.CosD(Angle) + .Ref.LabHeight / 2 * GeometryUtil.SinD(Angle)
+                        TopLoc += .Ref.LabWidth * GeometryUtil.CosDegrees(Angle) + .Ref.LabHeight / 2 * GeometryUtil.SinDegrees(Angle)
                     End If
                     TopLoc += .Ref.Label.MarginAbove(.Ref.Label.LayType) + .Ref.Label.MarginBelow(.Ref.Label.LayType)
                 End If
@@ -227,7 +227,7 @@ YY:
                         Angle = Math.Abs(.Ref.Label.Rotation(LayType))
                         ' On the left, |rotation| is used directly. For rotation 45, width 40 and
                         ' height 10: 40 × 0.707 + 5 × 0.707 ≈ 31.8.
-                        d.Meta.AxisLoc(0) += .Ref.LabWidth * GeometryUtil.CosD(Angle) + .Ref.LabHeight / 2 * GeometryUtil.SinD(Angle)
+                        d.Meta.AxisLoc(0) += .Ref.LabWidth * GeometryUtil.CosDegrees(Angle) + .Ref.LabHeight / 2 * GeometryUtil.SinDegrees(Angle)
                     End If
                     d.Meta.AxisLoc(0) += .Ref.Label.MarginAbove(LayType) + .Ref.Label.MarginBelow(LayType)
                 End If
@@ -285,7 +285,7 @@ YY:
                         RightLoc += .Ref.LabWidth
                     Else
                         Angle = Math.Abs(.Ref.Label.Rotation(LayType))
-                        RightLoc += .Ref.LabWidth * GeometryUtil.CosD(Angle) + .Ref.LabHeight / 2 * GeometryUtil.SinD(Angle)
+                        RightLoc += .Ref.LabWidth * GeometryUtil.CosDegrees(Angle) + .Ref.LabHeight / 2 * GeometryUtil.SinDegrees(Angle)
                     End If
                     RightLoc += .Ref.Label.MarginAbove(LayType) + .Ref.Label.MarginBelow(LayType)
                 End If

@@ -182,17 +182,17 @@ Namespace Charting
                                 If (BarS.BarS.Y(i) >= 0) Then
                                     ' Stacked totals are summed as data values. The running total
                                     ' and this value go back through AxisValue, are added, and
-                                    ' UnAxis maps the sum into plot space again, so a log axis
+                                    ' TransformValue maps the sum into plot space again, so a log axis
                                     ' stacks the real amounts. Positive and negative values keep
                                     ' separate totals. For example, with values mapped unchanged,
                                     ' 3, -2, 5 give segments 0 to 3, 0 to -2 and 3 to 8.
                                     LoSubTotalY = AxisRangeCalculator.AxisValue(LoSubTotalY, BarS.Axis(BarS.Meta.LoNum).Scale, BarS.Axis(BarS.Meta.LoNum).LogBaseId)
                                     LoSubTotalY = LoSubTotalY + (AxisRangeCalculator.AxisValue(BarS.BarS.Y(i), BarS.Axis(BarS.Meta.LoNum).Scale, BarS.Axis(BarS.Meta.LoNum).LogBaseId))
-                                    LoSubTotalY = AxisRangeCalculator.UnAxis(LoSubTotalY, BarS.Axis(BarS.Meta.LoNum).Scale, BarS.Axis(BarS.Meta.LoNum).LogBaseId)
+                                    LoSubTotalY = AxisRangeCalculator.TransformValue(LoSubTotalY, BarS.Axis(BarS.Meta.LoNum).Scale, BarS.Axis(BarS.Meta.LoNum).LogBaseId)
                                 Else
                                     LoSubTotalNY = AxisRangeCalculator.AxisValue(LoSubTotalNY, BarS.Axis(BarS.Meta.LoNum).Scale, BarS.Axis(BarS.Meta.LoNum).LogBaseId)
                                     LoSubTotalNY = LoSubTotalNY + AxisRangeCalculator.AxisValue(BarS.BarS.Y(i), BarS.Axis(BarS.Meta.LoNum).Scale, BarS.Axis(BarS.Meta.LoNum).LogBaseId)
-                                    LoSubTotalNY = AxisRangeCalculator.UnAxis(LoSubTotalNY, BarS.Axis(BarS.Meta.LoNum).Scale, BarS.Axis(BarS.Meta.LoNum).LogBaseId)
+                                    LoSubTotalNY = AxisRangeCalculator.TransformValue(LoSubTotalNY, BarS.Axis(BarS.Meta.LoNum).Scale, BarS.Axis(BarS.Meta.LoNum).LogBaseId)
                                 End If
                             End If
                         Case 0 'Unstacked Negative and Positive
@@ -256,7 +256,7 @@ Namespace Charting
                             Case BRAVATRO.Enums._BarFillDirection.Down
                                 PlotYBase = CInt(BarS.Meta.AxisLoc(BarS.Meta.LoGrp) - ((BarS.BarS.YMin - BarS.BarS.YMin) * YScaleFact) * BarBase)
                             Case Else
-                                PlotYBase = CInt(AxisRangeCalculator.UnAxis(0, BarS.Axis(BarS.Meta.LoNum).Scale, BarS.Axis(BarS.Meta.LoNum).LogBaseId))
+                                PlotYBase = CInt(AxisRangeCalculator.TransformValue(0, BarS.Axis(BarS.Meta.LoNum).Scale, BarS.Axis(BarS.Meta.LoNum).LogBaseId))
                                 PlotYBase = CInt(BarS.Meta.AxisLoc(BarS.Meta.LoGrp) - ((PlotYBase - BarS.BarS.YMin) * YScaleFact) * BarBase)
                         End Select
 
@@ -288,7 +288,7 @@ Namespace Charting
                                 ' where the previous total ended, so the segments touch.
                                 If (SubGrpNum = (1)) Then
                                     If (BarS.NumExtensionLines > 0) Then
-                                        LineY3 = AxisRangeCalculator.UnAxis(BarS.ExtensionLines(1).Value, BarS.Axis(BarS.Meta.LoNum).Scale, BarS.Axis(BarS.Meta.LoNum).LogBaseId)
+                                        LineY3 = AxisRangeCalculator.TransformValue(BarS.ExtensionLines(1).Value, BarS.Axis(BarS.Meta.LoNum).Scale, BarS.Axis(BarS.Meta.LoNum).LogBaseId)
                                         LineY2 = CInt(BarS.Meta.AxisLoc(BarS.Meta.LoGrp) - ((LineY3 - BarS.BarS.YMin) * YScaleFact) * BarBase)
                                         LineY1 = BarS.ExtensionLines(1).Value
                                     Else
@@ -309,7 +309,7 @@ Namespace Charting
                                 ' CustomExtendLine is set.
                                 If (BarS.NumExtensionLines > 0) Then
                                     If (BarS.CustomExtendLine <> 0) Then
-                                        LineY3 = AxisRangeCalculator.UnAxis(BarS.ExtensionLines(1).Value, BarS.Axis(BarS.Meta.LoNum).Scale, BarS.Axis(BarS.Meta.LoNum).LogBaseId)
+                                        LineY3 = AxisRangeCalculator.TransformValue(BarS.ExtensionLines(1).Value, BarS.Axis(BarS.Meta.LoNum).Scale, BarS.Axis(BarS.Meta.LoNum).LogBaseId)
                                         LineY2 = CInt(BarS.Meta.AxisLoc(BarS.Meta.LoGrp) - ((LineY3 - BarS.BarS.YMin) * YScaleFact) * BarBase)
                                         LineY1 = BarS.ExtensionLines(1).Value
                                     Else
@@ -558,11 +558,11 @@ Namespace Charting
             BarS.BarS.XMin = BarS.Axis(BarS.Meta.LoGrp).Ref.Minimum
             BarS.BarS.XMax = BarS.Axis(BarS.Meta.LoGrp).Ref.Maximum
             BarS.BarS.NumGroupsActive = BarS.BarS.NumGroups
-            ' Y is 1-based and index 0 is unused. Values are mapped by UnAxis into plot space, and
+            ' Y is 1-based and index 0 is unused. Values are mapped by TransformValue into plot space, and
             ' AxisValue maps them back when labels are written.
             ReDim BarS.BarS.Y(BarS.BarS.N)
             For i = 1 To BarS.BarS.N
-                BarS.BarS.Y(i) = AxisRangeCalculator.UnAxis(PlotArray(i).Y, BarS.Axis(BarS.Meta.LoNum).Scale, BarS.Axis(BarS.Meta.LoNum).LogBaseId)
+                BarS.BarS.Y(i) = AxisRangeCalculator.TransformValue(PlotArray(i).Y, BarS.Axis(BarS.Meta.LoNum).Scale, BarS.Axis(BarS.Meta.LoNum).LogBaseId)
             Next
 
         End Sub

@@ -108,8 +108,8 @@ Partial Module BarChartRenderer
                         ' it plus half LabHeight times SinDeg of it, and only the absolute
                         ' rotation matters.
                         RotOffset = 90 - Abs(.Ref.Label.Rotation(LayType))
-                        d.Meta.AxisLoc(iY) += .Ref.LabWidth * GeometryUtil.CosDeg(RotOffset) + _
-                                .Ref.LabHeight / 2 * GeometryUtil.SinDeg(RotOffset)
+                        d.Meta.AxisLoc(iY) += .Ref.LabWidth * GeometryUtil.CosDegrees(RotOffset) + _
+                                .Ref.LabHeight / 2 * GeometryUtil.SinDegrees(RotOffset)
                     End If
                     d.Meta.AxisLoc(iY) += .Ref.Label.MarginAbove(LayType) + _
                         .Ref.Label.MarginBelow(LayType)
@@ -183,8 +183,8 @@ Partial Module BarChartRenderer
                         AxLoc += .Ref.LabHeight
                     Else
                         RotOffset = 90 - Abs(.Ref.Label.Rotation(LayType))
-                        AxLoc += .Ref.LabWidth * GeometryUtil.CosDeg(RotOffset) + _
-                                .Ref.LabHeight / 2 * GeometryUtil.SinDeg(RotOffset)
+                        AxLoc += .Ref.LabWidth * GeometryUtil.CosDegrees(RotOffset) + _
+                                .Ref.LabHeight / 2 * GeometryUtil.SinDegrees(RotOffset)
                     End If
                     AxLoc += .Ref.Label.MarginAbove(LayType) + .Ref.Label.MarginBelow(LayType)
                 End If
@@ -260,8 +260,8 @@ Partial Module BarChartRenderer
                         ' rotation is used directly. Rotation 0 reserves the width, and plus or
                         ' minus 90 reserves the height.
                         RotOffset = Abs(.Ref.Label.Rotation(LayType))
-                        d.Meta.AxisLoc(o) += .Ref.LabWidth * GeometryUtil.CosDeg(RotOffset) + _
-                                .Ref.LabHeight / 2 * GeometryUtil.SinDeg(RotOffset)
+                        d.Meta.AxisLoc(o) += .Ref.LabWidth * GeometryUtil.CosDegrees(RotOffset) + _
+                                .Ref.LabHeight / 2 * GeometryUtil.SinDegrees(RotOffset)
                     End If
                     d.Meta.AxisLoc(o) += .Ref.Label.MarginAbove(LayType) + _
                         .Ref.Label.MarginBelow(LayType)
@@ -313,8 +313,8 @@ Partial Module BarChartRenderer
                         RtLoc += .Ref.LabWidth
                     Else
                         RotOffset = Abs(.Ref.Label.Rotation(LayType))
-                        RtLoc += .Ref.LabWidth * GeometryUtil.CosDeg(RotOffset) + _
-                                .Ref.LabHeight / 2 * GeometryUtil.SinDeg(RotOffset)
+                        RtLoc += .Ref.LabWidth * GeometryUtil.CosDegrees(RotOffset) + _
+                                .Ref.LabHeight / 2 * GeometryUtil.SinDegrees(RotOffset)
                     End If
                     RtLoc += .Ref.Label.MarginAbove(LayType) + .Ref.Label.MarginBelow(LayType)
                 End If

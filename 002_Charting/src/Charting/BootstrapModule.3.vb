@@ -196,8 +196,8 @@ Partial Module BootstrapModule
         ReDim XPoint(Limits.NumPointsPerGroup)
         ReDim YPoint(Limits.NumPointsPerGroup)
         For I = 1 To Limits.NumPointsPerGroup
-            XPoint(I) = (I + AxisRangeCalculator.Norm(-Margin, Margin, False)) / (Limits.NumPointsPerGroup + 1)
-            YPoint(I) = (I + AxisRangeCalculator.Norm(-Margin, Margin, False)) / (Limits.NumPointsPerGroup + 1)
+            XPoint(I) = (I + AxisRangeCalculator.RandomValue(-Margin, Margin, False)) / (Limits.NumPointsPerGroup + 1)
+            YPoint(I) = (I + AxisRangeCalculator.RandomValue(-Margin, Margin, False)) / (Limits.NumPointsPerGroup + 1)
             XPoint(I) *= W
             YPoint(I) *= YPost
             ' Despite their names, XSigma tracks the smallest X and Max_ the largest.

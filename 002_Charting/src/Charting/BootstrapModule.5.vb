@@ -337,8 +337,8 @@ Partial Module BootstrapModule
                             ' The label is copied only when a label variable is set.
                             If (d.SPL.DataLabelVar > 0) Then .Text = GValue
 
-                            .XScaled = AxisRangeCalculator.ScaleValue(.X, e.Axis(2).Scale, e.Axis(2).LogBaseId)
-                            .YScaled = AxisRangeCalculator.ScaleValue(.Y, e.Axis(0).Scale, e.Axis(0).LogBaseId)
+                            .XScaled = AxisRangeCalculator.TransformValue(.X, e.Axis(2).Scale, e.Axis(2).LogBaseId)
+                            .YScaled = AxisRangeCalculator.TransformValue(.Y, e.Axis(0).Scale, e.Axis(0).LogBaseId)
 
                             XScaled = .XScaled
                             YScaled = .YScaled
@@ -1325,8 +1325,8 @@ Partial Module BootstrapModule
                                             ' Points outside the current X or Y axis limits are
                                             ' skipped, so no symbol is drawn beyond the plot
                                             ' frame.
-                                            If (GeometryUtil.InRange(.predictedSums(N), e.Axis(3).Ref.Minimum, e.Axis(3).Ref.Maximum) = False) Then FILLFLAG = False
-                                            If (GeometryUtil.InRange(.YValues(N), e.Axis(0).Ref.Minimum, e.Axis(0).Ref.Maximum) = False) Then FILLFLAG = False
+                                            If (AxisRangeCalculator.IsWithin(.predictedSums(N), e.Axis(3).Ref.Minimum, e.Axis(3).Ref.Maximum) = False) Then FILLFLAG = False
+                                            If (AxisRangeCalculator.IsWithin(.YValues(N), e.Axis(0).Ref.Minimum, e.Axis(0).Ref.Maximum) = False) Then FILLFLAG = False
 
                                             If (FILLFLAG = True) Then
                                                 ' X uses Axis(2) while the range test above uses

@@ -338,7 +338,7 @@ Partial Module BootstrapModule
                     If plot.DataTick(0).Active <> 0 Then
                         ' A tick tests only the coordinate along its own edge, so a point off the
                         ' other axis still gets a tick.
-                        If GeometryUtil.IsInRange(yValue, plot.Axis(0).Ref.Minimum, plot.Axis(0).Ref.Maximum) Then
+                        If AxisRangeCalculator.IsWithin(yValue, plot.Axis(0).Ref.Minimum, plot.Axis(0).Ref.Maximum) Then
                             ' Grp is set before the draw so the tick group knows which series it
                             ' is drawing.
                             leftTicks.Grp = groupIndex
@@ -363,7 +363,7 @@ Partial Module BootstrapModule
                     End If
 
                     If plot.DataTick(1).Active <> 0 Then
-                        If GeometryUtil.IsInRange(yValue, plot.Axis(0).Ref.Minimum, plot.Axis(0).Ref.Maximum) Then
+                        If AxisRangeCalculator.IsWithin(yValue, plot.Axis(0).Ref.Minimum, plot.Axis(0).Ref.Maximum) Then
                             rightTicks.Grp = groupIndex
                             If plot.Axis(1).Line.Active = 0 Then
                                 halfWidth = 0
@@ -382,7 +382,7 @@ Partial Module BootstrapModule
                     End If
 
                     If plot.DataTick(2).Active <> 0 Then
-                        If GeometryUtil.IsInRange(xValue, plot.Axis(3).Ref.Minimum, plot.Axis(3).Ref.Maximum) Then
+                        If AxisRangeCalculator.IsWithin(xValue, plot.Axis(3).Ref.Minimum, plot.Axis(3).Ref.Maximum) Then
                             topTicks.Grp = groupIndex
                             If plot.Axis(2).Line.Active = 0 Then
                                 halfWidth = 0
@@ -401,7 +401,7 @@ Partial Module BootstrapModule
                     End If
 
                     If plot.DataTick(3).Active <> 0 Then
-                        If GeometryUtil.IsInRange(xValue, plot.Axis(3).Ref.Minimum, plot.Axis(3).Ref.Maximum) Then
+                        If AxisRangeCalculator.IsWithin(xValue, plot.Axis(3).Ref.Minimum, plot.Axis(3).Ref.Maximum) Then
                             bottomTicks.Grp = groupIndex
                             If plot.Axis(3).Line.Active = 0 Then
                                 halfWidth = 0

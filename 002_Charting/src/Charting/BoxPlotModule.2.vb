@@ -143,7 +143,7 @@ Namespace Charting
             '*****************************************************************************
             'Getting the metafile stream
 
-            Using metafile As Metafile = AxisRangeCalculator.OpenMetafile(e.MFName)
+            Using metafile As Metafile = AxisRangeCalculator.CreateMetafile(e.MFName)
                 If IsNothing(metafile) = True Then Exit Sub
                 Using ghPlot As Graphics = Graphics.FromImage(metafile)
                     ghPlot.SmoothingMode = SmoothingMode.AntiAlias

@@ -60,8 +60,8 @@ Partial Module BoxPlotModule
 				' rotation of 0 takes the other branch.
 				ang2 = 90 - System.Math.Abs(d.Axis(iAxisTop).Ref.Label.Rotation(t))
 				d.Meta.AxisLoc(iY) = d.Meta.AxisLoc(iY) + _
-						(d.Axis(iAxisTop).Ref.LabWidth * GeometryUtil.Sin(ang2) + _
-						d.Axis(iAxisTop).Ref.LabHeight / 2 * GeometryUtil.Cos(ang2))
+						(d.Axis(iAxisTop).Ref.LabWidth * GeometryUtil.SinDegrees(ang2) + _
+						d.Axis(iAxisTop).Ref.LabHeight / 2 * GeometryUtil.CosDegrees(ang2))
 			End If
 			d.Meta.AxisLoc(iY) = d.Meta.AxisLoc(iY) + _
 					d.Axis(iAxisTop).Ref.Label.MarginAbove(t) + _
@@ -115,7 +115,7 @@ Partial Module BoxPlotModule
 					top = CInt(top + .Ref.LabHeight)
 				Else
 					ang2 = (90 - System.Math.Abs(.Ref.Label.Rotation(t)))
-					top = CInt(top + (.Ref.LabWidth * GeometryUtil.Sin(ang2) + .Ref.LabHeight / 2 * GeometryUtil.Cos(ang2)))
+					top = CInt(top + (.Ref.LabWidth * GeometryUtil.SinDegrees(ang2) + .Ref.LabHeight / 2 * GeometryUtil.CosDegrees(ang2)))
 				End If
 				top = top + .Ref.Label.MarginAbove(t) + .Ref.Label.MarginBelow(t)
 			End If
@@ -184,7 +184,7 @@ Partial Module BoxPlotModule
 					' Side axes measure horizontal extent, so the angle is used directly, not 90
 					' minus it. Rotations of ±90 and 0 are exact cases above.
 					ang = System.Math.Abs(.Ref.Label.Rotation(t))
-					d.Meta.AxisLoc(iX) = d.Meta.AxisLoc(iX) + (.Ref.LabWidth * GeometryUtil.Sin(ang) + .Ref.LabHeight / 2 * GeometryUtil.Cos(ang))
+					d.Meta.AxisLoc(iX) = d.Meta.AxisLoc(iX) + (.Ref.LabWidth * GeometryUtil.SinDegrees(ang) + .Ref.LabHeight / 2 * GeometryUtil.CosDegrees(ang))
 				End If
 				d.Meta.AxisLoc(iX) = d.Meta.AxisLoc(iX) + .Ref.Label.MarginAbove(t) + .Ref.Label.MarginBelow(t)
 			End If
@@ -230,8 +230,8 @@ Partial Module BoxPlotModule
 				Else
 					W2 = System.Math.Abs(.Ref.Label.Rotation(t))
 					MaxSize = CInt(MaxSize + _
-							(.Ref.LabWidth * GeometryUtil.Sin(W2) + _
-							.Ref.LabHeight / 2 * GeometryUtil.Cos(W2)))
+							(.Ref.LabWidth * GeometryUtil.SinDegrees(W2) + _
+							.Ref.LabHeight / 2 * GeometryUtil.CosDegrees(W2)))
 				End If
 				MaxSize = MaxSize + .Ref.Label.MarginAbove(t) + .Ref.Label.MarginBelow(t)
 			End If

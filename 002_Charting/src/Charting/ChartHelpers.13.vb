@@ -77,8 +77,8 @@ Partial Module ChartHelpers
                 If (row Mod 1000 = 0) Then ' Abort sloppily...
                     If (worker.CancellationPending = True) Then Exit Sub
                 End If
-                xValue = AxisRangeCalculator.Convert2Scale(points(row).X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-                yValue = AxisRangeCalculator.Convert2Scale(points(row).Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+                xValue = AxisRangeCalculator.TransformValue(points(row).X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+                yValue = AxisRangeCalculator.TransformValue(points(row).Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
                 'initialize the group pointer position
                 grp = Math.Abs(points(row).Group)
                 If (grp = 0) Then grp = 1
@@ -203,10 +203,10 @@ Partial Module ChartHelpers
         Else
             If (worker.CancellationPending = True) Then Exit Sub
             'define extreme values (converted to scale and orientation)
-            yMin = AxisRangeCalculator.Convert2Scale(plot.Axis(0).Ref.Minimum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)   'Ymin
-            xLeft = AxisRangeCalculator.Convert2Scale(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)   'Xleft
-            yMax = AxisRangeCalculator.Convert2Scale(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)  'Ymax
-            xRight = AxisRangeCalculator.Convert2Scale(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)   'Xright
+            yMin = AxisRangeCalculator.TransformValue(plot.Axis(0).Ref.Minimum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)   'Ymin
+            xLeft = AxisRangeCalculator.TransformValue(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)   'Xleft
+            yMax = AxisRangeCalculator.TransformValue(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)  'Ymax
+            xRight = AxisRangeCalculator.TransformValue(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)   'Xright
 
             'calculate maximum and minimum pixel values for data frames
             pixYMin = AxisGeometry.CalcPixel(yMin, yMin, plot.Axis(0).Intercept, plot.Axis(0).Slope)
@@ -312,8 +312,8 @@ Partial Module ChartHelpers
                     If (worker.CancellationPending = True) Then Exit Sub
                 End If
                 ' Define the x and y axes & convert them to the scale if different...
-                xValue = AxisRangeCalculator.Convert2Scale(points(row).X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-                yValue = AxisRangeCalculator.Convert2Scale(points(row).Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+                xValue = AxisRangeCalculator.TransformValue(points(row).X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+                yValue = AxisRangeCalculator.TransformValue(points(row).Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
 
                 grp = Math.Abs(points(row).Group)
                 If (grp = 0) Then grp = 1
@@ -514,7 +514,7 @@ Partial Module ChartHelpers
                             ' Left and right ticks test only y, and bottom and top ticks only x,
                             ' so a tick is drawn even when the point's other coordinate lies
                             ' outside the frame.
-                            If (GeometryUtil.IsInRange(yValue, plot.Axis(0).Ref.Minimum, plot.Axis(0).Ref.Maximum) = True) Then
+                            If (AxisRangeCalculator.IsWithin(yValue, plot.Axis(0).Ref.Minimum, plot.Axis(0).Ref.Maximum) = True) Then
                                 'send: group structure
                                 'return: group number, point structure
                                 leftTicks.Grp = grp
@@ -535,7 +535,7 @@ Partial Module ChartHelpers
 
                         'code for the right tick
                         If (plot.DataTick(1).Active <> _ActivateType.Inactive) Then
-                            If (GeometryUtil.IsInRange(yValue, plot.Axis(0).Ref.Minimum, plot.Axis(0).Ref.Maximum) = True) Then
+                            If (AxisRangeCalculator.IsWithin(yValue, plot.Axis(0).Ref.Minimum, plot.Axis(0).Ref.Maximum) = True) Then
                                 rightTicks.Grp = grp
                                 If (plot.Axis(1).Line.Active = _ActivateType.Inactive) Then
                                     halfWidth = 0
@@ -553,7 +553,7 @@ Partial Module ChartHelpers
 
                         'code for the bottom tick
                         If (plot.DataTick(2).Active <> _ActivateType.Inactive) Then
-                            If (GeometryUtil.IsInRange(xValue, plot.Axis(3).Ref.Minimum, plot.Axis(3).Ref.Maximum) = True) Then
+                            If (AxisRangeCalculator.IsWithin(xValue, plot.Axis(3).Ref.Minimum, plot.Axis(3).Ref.Maximum) = True) Then
                                 bottomTicks.Grp = grp
                                 If (plot.Axis(2).Line.Active = _ActivateType.Inactive) Then
                                     halfWidth = 0
@@ -571,7 +571,7 @@ Partial Module ChartHelpers
 
                         'code for the top tick
                         If (plot.DataTick(3).Active <> _ActivateType.Inactive) Then
-                            If (GeometryUtil.IsInRange(xValue, plot.Axis(3).Ref.Minimum, plot.Axis(3).Ref.Maximum) = True) Then
+                            If (AxisRangeCalculator.IsWithin(xValue, plot.Axis(3).Ref.Minimum, plot.Axis(3).Ref.Maximum) = True) Then
                                 topTicks.Grp = grp
                                 If (plot.Axis(3).Line.Active = _ActivateType.Inactive) Then
                                     halfWidth = 0

@@ -401,7 +401,7 @@ Partial Module ChartHelpers
                 'Draw DataTick
                 If plotType = 26 Then
                     If plot.DataTick(0).Active <> 0 Then
-                        If GeometryUtil.IsInRange(yVal, plot.Axis(0).Ref.Minimum, plot.Axis(0).Ref.Maximum) Then
+                        If AxisRangeCalculator.IsWithin(yVal, plot.Axis(0).Ref.Minimum, plot.Axis(0).Ref.Maximum) Then
                             ' Grp is set on the structure before each tick is drawn, so it always
                             ' matches the current point's group.
                             tick0.Grp = grp
@@ -418,7 +418,7 @@ Partial Module ChartHelpers
                         End If
                     End If
                     If plot.DataTick(1).Active <> 0 Then
-                        If GeometryUtil.IsInRange(yVal, plot.Axis(0).Ref.Minimum, plot.Axis(0).Ref.Maximum) Then
+                        If AxisRangeCalculator.IsWithin(yVal, plot.Axis(0).Ref.Minimum, plot.Axis(0).Ref.Maximum) Then
                             tick1.Grp = grp
                             If plot.Axis(1).Line.Active = 0 Then
                                 halfWidth = 0
@@ -430,7 +430,7 @@ Partial Module ChartHelpers
                         End If
                     End If
                     If plot.DataTick(2).Active <> 0 Then
-                        If GeometryUtil.IsInRange(xVal, plot.Axis(3).Ref.Minimum, plot.Axis(3).Ref.Maximum) Then
+                        If AxisRangeCalculator.IsWithin(xVal, plot.Axis(3).Ref.Minimum, plot.Axis(3).Ref.Maximum) Then
                             tick2.Grp = grp
                             If plot.Axis(2).Line.Active = 0 Then
                                 halfWidth = 0
@@ -444,7 +444,7 @@ Partial Module ChartHelpers
                         End If
                     End If
                     If plot.DataTick(3).Active <> 0 Then
-                        If GeometryUtil.IsInRange(xVal, plot.Axis(3).Ref.Minimum, plot.Axis(3).Ref.Maximum) Then
+                        If AxisRangeCalculator.IsWithin(xVal, plot.Axis(3).Ref.Minimum, plot.Axis(3).Ref.Maximum) Then
                             tick3.Grp = grp
                             If plot.Axis(3).Line.Active = 0 Then
                                 halfWidth = 0

@@ -424,10 +424,10 @@ Partial Friend Module ChartHelpers
                     Value = CDbl(Plot.ExtraSymbols.Ref(j).LocationX)
                     ' The location goes through the axis scale (for example, log) before it is
                     ' converted to a pixel. Axis 2 carries x and axis 0 carries y.
-                    x = AxisRangeCalculator.Scaled(Value, Plot.Axis(2).Scale, Plot.Axis(2).LogBaseId)
+                    x = AxisRangeCalculator.TransformValue(Value, Plot.Axis(2).Scale, Plot.Axis(2).LogBaseId)
                     'Y Location
                     Value = CDbl(Plot.ExtraSymbols.Ref(j).LocationY)
-                    y = AxisRangeCalculator.Scaled(Value, Plot.Axis(0).Scale, Plot.Axis(0).LogBaseId)
+                    y = AxisRangeCalculator.TransformValue(Value, Plot.Axis(0).Scale, Plot.Axis(0).LogBaseId)
                     Dim lx, ly As Integer
                     lx = CInt(AxisGeometry.CalcPixel(x, x, Plot.Axis(2).Intercept, Plot.Axis(2).Slope))
                     ly = CInt(AxisGeometry.CalcPixel(y, y, Plot.Axis(0).Intercept, Plot.Axis(0).Slope))

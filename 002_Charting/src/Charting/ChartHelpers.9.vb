@@ -25,8 +25,8 @@ Partial Module ChartHelpers
                     yb = MathHelper.MaxValue(D.Meta.AxisLoc(3), D.Meta.AxisLoc(2))
                     ' The horizontal position is scaled by Axis(2) and the vertical one by
                     ' Axis(0). Swapping the indices would place the symbols on the wrong axes.
-                    ax0 = AxisRangeCalculator.RealCoord(CDbl(D.ExtraSymbols.Ref(n).LocationX), D.Axis(2).Scale, D.Axis(2).LogBaseId)
-                    ay0 = AxisRangeCalculator.RealCoord(CDbl(D.ExtraSymbols.Ref(n).LocationY), D.Axis(0).Scale, D.Axis(0).LogBaseId)
+                    ax0 = AxisRangeCalculator.TransformValue(CDbl(D.ExtraSymbols.Ref(n).LocationX), D.Axis(2).Scale, D.Axis(2).LogBaseId)
+                    ay0 = AxisRangeCalculator.TransformValue(CDbl(D.ExtraSymbols.Ref(n).LocationY), D.Axis(0).Scale, D.Axis(0).LogBaseId)
                     ax = CInt(AxisGeometry.RealPos(ax0, ax0, D.Axis(2).Intercept, D.Axis(2).Slope))
                     ay = CInt(AxisGeometry.RealPos(ay0, ay0, D.Axis(0).Intercept, D.Axis(0).Slope))
                     ' A symbol whose pixel position falls outside the plot rectangle is skipped
@@ -56,8 +56,8 @@ Partial Module ChartHelpers
                     ya = MathHelper.MinValue(D.Meta.AxisLoc(3), D.Meta.AxisLoc(2))
                     yb = MathHelper.MaxValue(D.Meta.AxisLoc(3), D.Meta.AxisLoc(2))
                     ' Same mapping as the bar/area plot: Axis(2) for X and Axis(0) for Y.
-                    ax0 = AxisRangeCalculator.RealCoord(CDbl(D.ExtraSymbols.Ref(n).LocationX), D.Axis(2).Scale, D.Axis(2).LogBaseId)
-                    ay0 = AxisRangeCalculator.RealCoord(CDbl(D.ExtraSymbols.Ref(n).LocationY), D.Axis(0).Scale, D.Axis(0).LogBaseId)
+                    ax0 = AxisRangeCalculator.TransformValue(CDbl(D.ExtraSymbols.Ref(n).LocationX), D.Axis(2).Scale, D.Axis(2).LogBaseId)
+                    ay0 = AxisRangeCalculator.TransformValue(CDbl(D.ExtraSymbols.Ref(n).LocationY), D.Axis(0).Scale, D.Axis(0).LogBaseId)
                     ax = CInt(AxisGeometry.RealPos(ax0, ax0, D.Axis(2).Intercept, D.Axis(2).Slope))
                     ay = CInt(AxisGeometry.RealPos(ay0, ay0, D.Axis(0).Intercept, D.Axis(0).Slope))
                     ' Symbols outside the plot rectangle are skipped.

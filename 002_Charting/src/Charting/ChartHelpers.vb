@@ -155,8 +155,8 @@ Partial Module ChartHelpers
         Select Case mode
             Case 0
                 'Must consider arrows, which are beyond the border
-                GeometryUtil.GetCapAdjustment(line.Style.BeginArrow, beginCap, line.Style.Width)
-                GeometryUtil.GetCapAdjustment(line.Style.EndArrow, endCap, line.Style.Width)
+                GeometryUtil.GetPenCapAdjustment(line.Style.BeginArrow, beginCap, line.Style.Width)
+                GeometryUtil.GetPenCapAdjustment(line.Style.EndArrow, endCap, line.Style.Width)
                 ' The wider cap decides capScale. On equal widths the begin cap is used.
                 If beginCap.CapWidth >= endCap.CapWidth Then
                     Dim capClone As Object = beginCap.Clone
@@ -184,8 +184,8 @@ Partial Module ChartHelpers
 
             Case 5
                 'Must consider arrows, which are beyond the border
-                GeometryUtil.GetCapAdjustment(line.Style.BeginArrow, beginCap, line.Style.Width)
-                GeometryUtil.GetCapAdjustment(line.Style.EndArrow, endCap, line.Style.Width)
+                GeometryUtil.GetPenCapAdjustment(line.Style.BeginArrow, beginCap, line.Style.Width)
+                GeometryUtil.GetPenCapAdjustment(line.Style.EndArrow, endCap, line.Style.Width)
                 If beginCap.CapWidth >= endCap.CapWidth Then
                     Dim capClone As Object = beginCap.Clone
                     widerCap = capClone
@@ -196,8 +196,8 @@ Partial Module ChartHelpers
                 capScale = GeometryUtil.GetCapScale(widerCap.LCType, line.Style.Width)
 
                 ' Unlike mode 0, this mode measures from the BX/BY points, and its cap lengths
-                ' come from SplitCapLengths.
-                GeometryUtil.SplitCapLengths(beginCap.CapLength, endCap.CapLength, leadLength, trailLength)
+                ' come from GetCapOffsets.
+                GeometryUtil.GetCapOffsets(beginCap.CapLength, endCap.CapLength, leadLength, trailLength)
                 halfWidth = MathHelper.ScaleValue(beginCap.CapWidth, endCap.CapWidth) / 2
                 ' Keeps the cross-axis padding above zero when neither end has an arrow.
                 If halfWidth <= 0 Then halfWidth = 1.0!
@@ -210,8 +210,8 @@ Partial Module ChartHelpers
                 ' Modes 1 and 3 are the vertical counterparts of 0 and 5. The fill turns 90
                 ' degrees and the length and cross axes swap between X and Y.
                 fill.Angle = fill.Angle + 90
-                GeometryUtil.GetCapAdjustment(line.Style.BeginArrow, beginCap, line.Style.Width)
-                GeometryUtil.GetCapAdjustment(line.Style.EndArrow, endCap, line.Style.Width)
+                GeometryUtil.GetPenCapAdjustment(line.Style.BeginArrow, beginCap, line.Style.Width)
+                GeometryUtil.GetPenCapAdjustment(line.Style.EndArrow, endCap, line.Style.Width)
                 If beginCap.CapWidth >= endCap.CapWidth Then
                     Dim capClone As Object = beginCap.Clone
                     widerCap = capClone
@@ -233,8 +233,8 @@ Partial Module ChartHelpers
 
             Case 3
                 fill.Angle = fill.Angle + 90
-                GeometryUtil.GetCapAdjustment(line.Style.BeginArrow, beginCap, line.Style.Width)
-                GeometryUtil.GetCapAdjustment(line.Style.EndArrow, endCap, line.Style.Width)
+                GeometryUtil.GetPenCapAdjustment(line.Style.BeginArrow, beginCap, line.Style.Width)
+                GeometryUtil.GetPenCapAdjustment(line.Style.EndArrow, endCap, line.Style.Width)
                 If beginCap.CapWidth >= endCap.CapWidth Then
                     Dim capClone As Object = beginCap.Clone
                     widerCap = capClone
@@ -253,14 +253,14 @@ Partial Module ChartHelpers
                 fill.Bounds.Width = Math.Abs(points.BX2 - points.BX1) + capWidth * capScale + 1
 
             Case 2 'Angle
-                ' Diagonal lines take their box from CalculateLinearBounds, and the fill turns 45
+                ' Diagonal lines take their box from GetDiagonalBounds, and the fill turns 45
                 ' degrees.
                 fill.Angle = fill.Angle + 45
-                GeometryUtil.GetCapAdjustment(line.Style.BeginArrow, beginCap, line.Style.Width)
-                GeometryUtil.GetCapAdjustment(line.Style.EndArrow, endCap, line.Style.Width)
+                GeometryUtil.GetPenCapAdjustment(line.Style.BeginArrow, beginCap, line.Style.Width)
+                GeometryUtil.GetPenCapAdjustment(line.Style.EndArrow, endCap, line.Style.Width)
 
                 '[Linear Calculation]
-                GeometryUtil.CalculateLinearBounds(points.X1, points.Y1, points.X2, points.Y2, line.Style.Width, beginCap, endCap, left, right, top, bottom)
+                GeometryUtil.GetDiagonalBounds(points.X1, points.Y1, points.X2, points.Y2, line.Style.Width, beginCap, endCap, left, right, top, bottom)
                 ' Gradients get the exact box. Every other brush gets the half-pixel padding used
                 ' by the other modes.
                 If fill.BrushType = 2 And Not fill.GradientType = 0 Then

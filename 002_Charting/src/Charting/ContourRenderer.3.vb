@@ -82,8 +82,8 @@ Partial Module ContourRenderer
           ' Vertical extent of a tilted reference label. With a width of 40, a height of 12 and a
           ' rotation of 30, this is 40 * cos 60 + 6 * sin 60, about 25.2. A rotation of 90 or -90
           ' gives the full width.
-          ContourPlot.Meta.AxisLoc(2) += .Ref.LabWidth * GeometryUtil.Cosine(Rotation) + _
-          (.Ref.LabHeight / 2.0!) * GeometryUtil.Sine(Rotation)
+          ContourPlot.Meta.AxisLoc(2) += .Ref.LabWidth * GeometryUtil.CosDegrees(Rotation) + _
+          (.Ref.LabHeight / 2.0!) * GeometryUtil.SinDegrees(Rotation)
 
         End If
 
@@ -168,8 +168,8 @@ Partial Module ContourRenderer
 
           Rotation = 90 - Abs(.Ref.Label.Rotation(RotationNdx))
 
-          i += .Ref.LabWidth * GeometryUtil.Cosine(Rotation) + _
-          (.Ref.LabHeight / 2.0!) * GeometryUtil.Sine(Rotation)
+          i += .Ref.LabWidth * GeometryUtil.CosDegrees(Rotation) + _
+          (.Ref.LabHeight / 2.0!) * GeometryUtil.SinDegrees(Rotation)
 
         End If
 
@@ -398,8 +398,8 @@ Partial Module ContourRenderer
           ' Horizontal extent of a tilted reference label. With a width of 40, a height of 12 and
           ' a rotation of 30, this is 40 * cos 30 + 6 * sin 30, about 37.6. Unlike the top and
           ' bottom axes, the angle is used without the 90 offset.
-          ContourPlot.Meta.AxisLoc(0) += .Ref.LabWidth * GeometryUtil.Cosine(Rotation) + _
-          (.Ref.LabHeight / 2.0!) * GeometryUtil.Sine(Rotation)
+          ContourPlot.Meta.AxisLoc(0) += .Ref.LabWidth * GeometryUtil.CosDegrees(Rotation) + _
+          (.Ref.LabHeight / 2.0!) * GeometryUtil.SinDegrees(Rotation)
 
         End If
 
@@ -474,8 +474,8 @@ Partial Module ContourRenderer
 
           Rotation = Abs(.Ref.Label.Rotation(RotationNdx))
 
-          i += .Ref.LabWidth * GeometryUtil.Cosine(Rotation) + _
-          (.Ref.LabHeight / 2.0!) * GeometryUtil.Sine(Rotation)
+          i += .Ref.LabWidth * GeometryUtil.CosDegrees(Rotation) + _
+          (.Ref.LabHeight / 2.0!) * GeometryUtil.SinDegrees(Rotation)
 
         End If
 

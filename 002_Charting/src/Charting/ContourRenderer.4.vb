@@ -46,8 +46,8 @@ Namespace Charting
                 If index Mod 1000 = 0 Then
                     If worker.CancellationPending Then Exit Sub
                 End If
-                dataX = AxisRangeCalculator.ScaleValue(data(index).X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-                dataY = AxisRangeCalculator.ScaleValue(data(index).Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+                dataX = AxisRangeCalculator.TransformValue(data(index).X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+                dataY = AxisRangeCalculator.TransformValue(data(index).Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
                 ' A scaled value of -1.7E+308 on either axis leaves the point undrawn.
                 If dataX <> -1.7E+308 And dataY <> -1.7E+308 Then
                     px = AxisGeometry.Rescale(dataX, dataX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
@@ -69,10 +69,10 @@ Namespace Charting
             ' The gradient cells, the colour bar, its labels and its title are drawn only in stage
             ' 2.
             If stage = 2 AndAlso plot.ShowGradientFill <> 0 Then
-                scaledXMin = AxisRangeCalculator.ScaleValue(xMin, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-                scaledYMin = AxisRangeCalculator.ScaleValue(yMin, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
-                scaledXMax = AxisRangeCalculator.ScaleValue(xMax, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-                scaledYMax = AxisRangeCalculator.ScaleValue(yMax, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+                scaledXMin = AxisRangeCalculator.TransformValue(xMin, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+                scaledYMin = AxisRangeCalculator.TransformValue(yMin, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+                scaledXMax = AxisRangeCalculator.TransformValue(xMax, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+                scaledYMax = AxisRangeCalculator.TransformValue(yMax, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
 
                 plotLeft = AxisGeometry.Rescale(scaledXMin, scaledXMin, plot.Axis(2).Intercept, plot.Axis(2).Slope)
                 plotBottom = AxisGeometry.Rescale(scaledYMin, scaledYMin, plot.Axis(0).Intercept, plot.Axis(0).Slope)
@@ -491,8 +491,8 @@ Namespace Charting
                     ' flags are required.
                     If .Active * .Valid Then
                         ' get true scale values for symbol plotting location
-                        scaledX = AxisRangeCalculator.ScaleValue(CDbl(.LocationX), plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-                        scaledY = AxisRangeCalculator.ScaleValue(CDbl(.LocationY), plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+                        scaledX = AxisRangeCalculator.TransformValue(CDbl(.LocationX), plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+                        scaledY = AxisRangeCalculator.TransformValue(CDbl(.LocationY), plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
                         'transform to draw coordinates
                         px = CInt(AxisGeometry.Rescale(scaledX, scaledX, plot.Axis(2).Intercept, plot.Axis(2).Slope))
                         py = CInt(AxisGeometry.Rescale(scaledY, scaledY, plot.Axis(0).Intercept, plot.Axis(0).Slope))

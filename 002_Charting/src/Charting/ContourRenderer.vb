@@ -75,7 +75,7 @@ Friend Sub RenderContour( _
 
   ' Both Using blocks dispose the metafile and the Graphics even when a cancellation check exits
   ' the sub part way through.
-  Using TheMeta As Metafile = AxisRangeCalculator.GetTheMeta(e.MFName)
+  Using TheMeta As Metafile = AxisRangeCalculator.CreateMetafile(e.MFName)
     If IsNothing(TheMeta) Then
       Exit Sub
     End If

@@ -166,8 +166,8 @@ Partial Module KMPlotHelpers
                                 If .XYInBounds = True Then
                                     ' Axis 2 scales X and axis 0 scales Y. The same pairing is
                                     ' used for every point conversion in this module.
-                                    XBreak1 = AxisRangeCalculator.GetScaledValue(.X, P.Axis(2).Scale, P.Axis(2).LogBaseId)
-                                    YBreak1 = AxisRangeCalculator.GetScaledValue(.Y, P.Axis(0).Scale, P.Axis(0).LogBaseId)
+                                    XBreak1 = AxisRangeCalculator.TransformValue(.X, P.Axis(2).Scale, P.Axis(2).LogBaseId)
+                                    YBreak1 = AxisRangeCalculator.TransformValue(.Y, P.Axis(0).Scale, P.Axis(0).LogBaseId)
                                     ' Both positive and negative censor codes count as censored.
                                     ' Only 0 is treated as an event.
                                     Code = Math.Abs(.Censor)
@@ -494,8 +494,8 @@ Partial Module KMPlotHelpers
                 If .Active * .Valid Then
                     ' The plot-area test is done on raw data coordinates, before axis scaling.
                     If LineRenderer.IsInPlotArea(CDbl(.LocationX), CDbl(.LocationY), P.Meta) = True Then
-                        XBreak1 = AxisRangeCalculator.GetScaledValue(CDbl(.LocationX), P.Axis(2).Scale, P.Axis(2).LogBaseId)
-                        YBreak1 = AxisRangeCalculator.GetScaledValue(CDbl(.LocationY), P.Axis(0).Scale, P.Axis(0).LogBaseId)
+                        XBreak1 = AxisRangeCalculator.TransformValue(CDbl(.LocationX), P.Axis(2).Scale, P.Axis(2).LogBaseId)
+                        YBreak1 = AxisRangeCalculator.TransformValue(CDbl(.LocationY), P.Axis(0).Scale, P.Axis(0).LogBaseId)
                         PXVal = CInt(AxisGeometry.ValueToPixel(XBreak1, XBreak1, P.Axis(2).Intercept, P.Axis(2).Slope))
                         PYVal = CInt(AxisGeometry.ValueToPixel(YBreak1, YBreak1, P.Axis(0).Intercept, P.Axis(0).Slope))
                         LineRenderer.DrawSymbol(P.ExtraSymbols.Group(i), PXVal, PYVal, g)

@@ -155,7 +155,7 @@ Partial Module LineRenderer
             ' A location that is not numeric falls back to the middle of the reference range. For
             ' example, Minimum 0 and Maximum 10 give 5.
             If IsNumeric(textLine.LocationH(textLine.LayType)) Then
-                ridder = AxisRangeCalculator.ToScale _
+                ridder = AxisRangeCalculator.TransformValue _
                           (CDbl(textLine.LocationH(textLine.LayType)), _
                           hAxis.Scale, hAxis.LogBaseId)
             Else
@@ -163,7 +163,7 @@ Partial Module LineRenderer
             End If
 
             If IsNumeric(textLine.LocationV(textLine.LayType)) Then
-                r2der = AxisRangeCalculator.ToScale _
+                r2der = AxisRangeCalculator.TransformValue _
                                    (CDbl(textLine.LocationV(textLine.LayType)), _
                                    vAxis.Scale, vAxis.LogBaseId)
             Else

@@ -288,7 +288,7 @@ Partial Module LineRenderer
 			.Bounds.Y = bottom
 		End With
 		interiorbrush = New System.Drawing.SolidBrush(System.Drawing.Color.Wheat)
-		ChartHelpers.CreateFillBrush(AxisRangeCalculator.ConvertTranspToPercent(LineData.Transparency), 0, myfill, interiorbrush)
+		ChartHelpers.CreateFillBrush(AxisRangeCalculator.TransparencyToAlpha(LineData.Transparency), 0, myfill, interiorbrush)
 		g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
 		Dim bigRect As System.Drawing.RectangleF
 		bigRect = New System.Drawing.RectangleF(x1, bottom, myfill.Bounds.Width, myfill.Bounds.Height)

@@ -96,7 +96,7 @@ Partial Module LineRenderer
                 End If
                 '* get pen cap scaling factor
                 capScale = GeometryUtil.GetCapScale(penCap.LCType, styleInfo.Width)
-                Call GeometryUtil.GetCapLengths(beginCap.CapLength, endCap.CapLength, beginLength, endLength)
+                Call GeometryUtil.GetCapOffsets(beginCap.CapLength, endCap.CapLength, beginLength, endLength)
                 '* set up fill bounding rectangle
                 halfWidth = MathHelper.ScaleValue(beginCap.CapWidth, endCap.CapWidth) / 2
                 ' Half width never drops below 1, so a box with no arrows still gets a band of at

@@ -287,7 +287,7 @@ Partial Module LineRenderer
             .Bounds.X = XMin : .Bounds.Y = YMin
             ' The Wheat brush is only the starting value handed to CreateFillBrush.
             Brush = New SolidBrush(Color.Wheat)
-            ChartHelpers.CreateFillBrush(AxisRangeCalculator.ScaleIndex(DrawThruPt), 0, _
+            ChartHelpers.CreateFillBrush(AxisRangeCalculator.TransparencyToAlpha(DrawThruPt), 0, _
                 ShadeCopy, Brush)
             ' This sets smoothing on g itself, so it stays in effect for later drawing on the same
             ' Graphics.

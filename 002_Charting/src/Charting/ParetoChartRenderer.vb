@@ -910,9 +910,9 @@ Friend Module ParetoChartRenderer
                 ' Position 2 draws the label even when the bar's value is outside the axis range.
                 If chart.DataLabel.Active = 1 AndAlso (inRange Or chart.DataLabelPosition = 2) Then
                     With chart.Axis(chart.Meta.LoVert)
-                        scaleMax = AxisRangeCalculator.TransformLabelValue(chart.BarS.YMax, .Scale, .LogBaseId)
-                        scaleMin = AxisRangeCalculator.TransformLabelValue(chart.BarS.YMin, .Scale, .LogBaseId)
-                        labelValue = AxisRangeCalculator.TransformLabelValue(chart.BarS.Y(groupNo), .Scale, .LogBaseId)
+                        scaleMax = AxisRangeCalculator.TransformValue(chart.BarS.YMax, .Scale, .LogBaseId)
+                        scaleMin = AxisRangeCalculator.TransformValue(chart.BarS.YMin, .Scale, .LogBaseId)
+                        labelValue = AxisRangeCalculator.TransformValue(chart.BarS.Y(groupNo), .Scale, .LogBaseId)
                     End With
                     If chart.DataLabelFormat.DecimalsAuto Then
                         LineRenderer.SetAutoDecimals(scaleMin, scaleMax, chart.DataLabelFormat)
@@ -953,8 +953,8 @@ Friend Module ParetoChartRenderer
                 If chart.DataLabelPct.Active = 1 Then
                     If cumInRange Then
                         With chart.Axis(chart.Meta.LoVert)
-                            pctMax = AxisRangeCalculator.TransformLabelValue(chart.BarS.YMax, .Scale, .LogBaseId)
-                            pctMin = AxisRangeCalculator.TransformLabelValue(chart.BarS.YMin, .Scale, .LogBaseId)
+                            pctMax = AxisRangeCalculator.TransformValue(chart.BarS.YMax, .Scale, .LogBaseId)
+                            pctMin = AxisRangeCalculator.TransformValue(chart.BarS.YMin, .Scale, .LogBaseId)
                         End With
                         Select Case chart.AxisScale
                             Case _ParetoScale.Individual

@@ -396,8 +396,8 @@ Partial Module RosePlotRenderer
                     End If
                 End If
                 If .Active * .Valid <> 0 Then
-                    xValue = AxisRangeCalculator.ScaleValue(CDbl(.LocationX), plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-                    yValue = AxisRangeCalculator.ScaleValue(CDbl(.LocationY), plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+                    xValue = AxisRangeCalculator.TransformValue(CDbl(.LocationX), plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+                    yValue = AxisRangeCalculator.TransformValue(CDbl(.LocationY), plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
                     pixelX = CInt(AxisGeometry.ToPixel(xValue, xValue, plot.Axis(2).Intercept, plot.Axis(2).Slope))
                     pixelY = CInt(AxisGeometry.ToPixel(yValue, yValue, plot.Axis(0).Intercept, plot.Axis(0).Slope))
                     LineRenderer.DrawSymbol(plot.ExtraSymbols.Group(refIndex), pixelX, pixelY, canvas)
@@ -511,8 +511,8 @@ Partial Module RosePlotRenderer
                     Exit Sub
                 End If
             End If
-            xValue = AxisRangeCalculator.ScaleValue(data(pointIndex).X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-            yValue = AxisRangeCalculator.ScaleValue(data(pointIndex).Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+            xValue = AxisRangeCalculator.TransformValue(data(pointIndex).X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+            yValue = AxisRangeCalculator.TransformValue(data(pointIndex).Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
             ' A group of 0 or a negative group is folded onto group 1 or its absolute value for
             ' the per-group sums.
             groupIndex = Math.Abs(data(pointIndex).Group)
@@ -554,10 +554,10 @@ Partial Module RosePlotRenderer
             Exit Sub
         End If
         extraFlag = False
-        yMinScaled = AxisRangeCalculator.ScaleValue(plot.Axis(0).Ref.Minimum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
-        xMinScaled = AxisRangeCalculator.ScaleValue(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-        yMaxScaled = AxisRangeCalculator.ScaleValue(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
-        xMaxScaled = AxisRangeCalculator.ScaleValue(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+        yMinScaled = AxisRangeCalculator.TransformValue(plot.Axis(0).Ref.Minimum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+        xMinScaled = AxisRangeCalculator.TransformValue(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+        yMaxScaled = AxisRangeCalculator.TransformValue(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+        xMaxScaled = AxisRangeCalculator.TransformValue(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
         yMinPixel = CInt(AxisGeometry.ToPixel(yMinScaled, yMinScaled, plot.Axis(0).Intercept, plot.Axis(0).Slope))
         yMaxPixel = CInt(AxisGeometry.ToPixel(yMaxScaled, yMaxScaled, plot.Axis(0).Intercept, plot.Axis(0).Slope))
         xMinPixel = CInt(AxisGeometry.ToPixel(xMinScaled, xMinScaled, plot.Axis(2).Intercept, plot.Axis(2).Slope))
@@ -920,8 +920,8 @@ Partial Module RosePlotRenderer
                     Exit Sub
                 End If
             End If
-            xValue = AxisRangeCalculator.ScaleValue(data(pointIndex).X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-            yValue = AxisRangeCalculator.ScaleValue(data(pointIndex).Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+            xValue = AxisRangeCalculator.TransformValue(data(pointIndex).X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+            yValue = AxisRangeCalculator.TransformValue(data(pointIndex).Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
             groupIndex = Math.Abs(data(pointIndex).Group)
             If groupIndex = 0 Then
                 groupIndex = 1
@@ -967,10 +967,10 @@ Partial Module RosePlotRenderer
         If worker.CancellationPending Then
             Exit Sub
         End If
-        yMinScaled = AxisRangeCalculator.ScaleValue(plot.Axis(0).Ref.Minimum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
-        xMinScaled = AxisRangeCalculator.ScaleValue(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-        yMaxScaled = AxisRangeCalculator.ScaleValue(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
-        xMaxScaled = AxisRangeCalculator.ScaleValue(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+        yMinScaled = AxisRangeCalculator.TransformValue(plot.Axis(0).Ref.Minimum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+        xMinScaled = AxisRangeCalculator.TransformValue(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+        yMaxScaled = AxisRangeCalculator.TransformValue(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+        xMaxScaled = AxisRangeCalculator.TransformValue(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
         yMinPixel = CInt(AxisGeometry.ToPixel(yMinScaled, yMinScaled, plot.Axis(0).Intercept, plot.Axis(0).Slope))
         yMaxPixel = CInt(AxisGeometry.ToPixel(yMaxScaled, yMaxScaled, plot.Axis(0).Intercept, plot.Axis(0).Slope))
         xMinPixel = CInt(AxisGeometry.ToPixel(xMinScaled, xMinScaled, plot.Axis(2).Intercept, plot.Axis(2).Slope))
@@ -1134,8 +1134,8 @@ Partial Module RosePlotRenderer
                     Exit Sub
                 End If
             End If
-            xValue = AxisRangeCalculator.ScaleValue(data(pointIndex).X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-            yValue = AxisRangeCalculator.ScaleValue(data(pointIndex).Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+            xValue = AxisRangeCalculator.TransformValue(data(pointIndex).X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+            yValue = AxisRangeCalculator.TransformValue(data(pointIndex).Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
             groupIndex = Math.Abs(data(pointIndex).Group)
             If groupIndex = 0 Then
                 groupIndex = 1
@@ -1163,10 +1163,10 @@ Partial Module RosePlotRenderer
         If worker.CancellationPending Then
             Exit Sub
         End If
-        yMinScaled = AxisRangeCalculator.ScaleValue(plot.Axis(0).Ref.Minimum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
-        xMinScaled = AxisRangeCalculator.ScaleValue(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-        yMaxScaled = AxisRangeCalculator.ScaleValue(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
-        xMaxScaled = AxisRangeCalculator.ScaleValue(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+        yMinScaled = AxisRangeCalculator.TransformValue(plot.Axis(0).Ref.Minimum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+        xMinScaled = AxisRangeCalculator.TransformValue(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+        yMaxScaled = AxisRangeCalculator.TransformValue(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
+        xMaxScaled = AxisRangeCalculator.TransformValue(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
         yMinPixel = CInt(AxisGeometry.ToPixel(yMinScaled, yMinScaled, plot.Axis(0).Intercept, plot.Axis(0).Slope))
         yMaxPixel = CInt(AxisGeometry.ToPixel(yMaxScaled, yMaxScaled, plot.Axis(0).Intercept, plot.Axis(0).Slope))
         xMinPixel = CInt(AxisGeometry.ToPixel(xMinScaled, xMinScaled, plot.Axis(2).Intercept, plot.Axis(2).Slope))
