@@ -137,7 +137,7 @@ For L As Integer = 1 To d.MaxDataIndex
                                 d.LineValLabs.RefVals(0).RefValTxt.Text = .LabelY.Text
 
 
-                                AxisGeometry.MeasureText(d.LineValLabs.RefVals(0).RefValTxt, textWidth, textHeight, g)
+                                TextMeasurer.MeasureText(d.LineValLabs.RefVals(0).RefValTxt, textWidth, textHeight, g)
                                 .LabelY.Height = textHeight
                                 .LabelY.Width = textWidth
 
@@ -158,7 +158,7 @@ For L As Integer = 1 To d.MaxDataIndex
 
                                 d.LineValLabs.RefVals(0).RefValTxt.Text = .LabelLower.Text
 
-                                AxisGeometry.MeasureText(d.LineValLabs.RefVals(0).RefValTxt, textWidth, textHeight, g)
+                                TextMeasurer.MeasureText(d.LineValLabs.RefVals(0).RefValTxt, textWidth, textHeight, g)
                                 .LabelLower.Height = textHeight
                                 .LabelLower.Width = textWidth
 
@@ -179,7 +179,7 @@ For L As Integer = 1 To d.MaxDataIndex
 
                                 d.LineValLabs.RefVals(0).RefValTxt.Text = .LabelUpper.Text
 
-                                AxisGeometry.MeasureText(d.LineValLabs.RefVals(0).RefValTxt, textWidth, textHeight, g)
+                                TextMeasurer.MeasureText(d.LineValLabs.RefVals(0).RefValTxt, textWidth, textHeight, g)
                                 .LabelUpper.Height = textHeight
                                 .LabelUpper.Width = textWidth
 
@@ -295,7 +295,7 @@ End Sub
                 End If
 
                 d.Ref.Label.Text = d.Ref.RefLab(V1)
-                AxisGeometry.MeasureText(d.Ref.Label, s, r, g)
+                TextMeasurer.MeasureText(d.Ref.Label, s, r, g)
                 If d.Ref.LabWidth < s Then d.Ref.LabWidth = s
                 If d.Ref.LabHeight < r Then d.Ref.LabHeight = r
             End If

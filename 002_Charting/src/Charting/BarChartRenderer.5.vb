@@ -241,7 +241,7 @@ Namespace Charting
                                 Case 1
                                     Legend.NumEntries = Legend.NumEntries + 1
                                     If (.CustomTitle = 1) Then
-                                        AxisGeometry.cMetricText(tempTitle, .TitleWidth, .TitleHeight, g)
+                                        TextMeasurer.MeasureText(tempTitle, .TitleWidth, .TitleHeight, g)
                                     Else
                                         .TitleWidth = 0
                                         .TitleHeight = 0
@@ -249,7 +249,7 @@ Namespace Charting
 
                                     VertLabCenter = .TitleHeight
                                     SLModHeight = .TitleWidth
-                                    AxisGeometry.cMetricText(temp, .TWidth, .THeight, g)
+                                    TextMeasurer.MeasureText(temp, .TWidth, .THeight, g)
                                     If (.THeight > Legend.MaxTHeight) Then
                                         Legend.MaxTHeight = (.THeight)
                                     End If

@@ -62,10 +62,10 @@ Partial Module BootstrapModule
         xMin = AxisRangeCalculator.TransformValue(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
         yMax = AxisRangeCalculator.TransformValue(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
         xMax = AxisRangeCalculator.TransformValue(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-        yMinPixel = CInt(AxisGeometry.ScaleToPixel(yMin, yMin, plot.Axis(0).Intercept, plot.Axis(0).Slope))
-        yMaxPixel = CInt(AxisGeometry.ScaleToPixel(yMax, yMax, plot.Axis(0).Intercept, plot.Axis(0).Slope))
-        xMinPixel = CInt(AxisGeometry.ScaleToPixel(xMin, xMin, plot.Axis(2).Intercept, plot.Axis(2).Slope))
-        xMaxPixel = CInt(AxisGeometry.ScaleToPixel(xMax, xMax, plot.Axis(2).Intercept, plot.Axis(2).Slope))
+        yMinPixel = CInt(AxisGeometry.ToPixel(yMin, yMin, plot.Axis(0).Intercept, plot.Axis(0).Slope))
+        yMaxPixel = CInt(AxisGeometry.ToPixel(yMax, yMax, plot.Axis(0).Intercept, plot.Axis(0).Slope))
+        xMinPixel = CInt(AxisGeometry.ToPixel(xMin, xMin, plot.Axis(2).Intercept, plot.Axis(2).Slope))
+        xMaxPixel = CInt(AxisGeometry.ToPixel(xMax, xMax, plot.Axis(2).Intercept, plot.Axis(2).Slope))
 
         'Setup bars, ticks and lines
         If plot.DataBar(0).Active <> 0 And objectType = 24 Then
@@ -159,8 +159,8 @@ Partial Module BootstrapModule
             ' missing-value marker.
             If xValue <> -1.7E+308 And yValue <> -1.7E+308 Then
 
-                xPixelF = CSng(AxisGeometry.ScaleToPixel(xValue, xValue, plot.Axis(2).Intercept, plot.Axis(2).Slope))
-                yPixelF = CSng(AxisGeometry.ScaleToPixel(yValue, yValue, plot.Axis(0).Intercept, plot.Axis(0).Slope))
+                xPixelF = CSng(AxisGeometry.ToPixel(xValue, xValue, plot.Axis(2).Intercept, plot.Axis(2).Slope))
+                yPixelF = CSng(AxisGeometry.ToPixel(yValue, yValue, plot.Axis(0).Intercept, plot.Axis(0).Slope))
                 xPixel = CInt(xPixelF)
                 yPixel = CInt(yPixelF)
 

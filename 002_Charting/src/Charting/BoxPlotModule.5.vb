@@ -241,7 +241,7 @@ Partial Module BoxPlotModule
 
                             'Variable Label First
                             If .CustomTitle = 1 Then
-                                Call AxisGeometry.TextDimensions(abc_Title, .TitleWidth, _
+                                Call TextMeasurer.MeasureText(abc_Title, .TitleWidth, _
                                                                  .TitleHeight, g)
                             Else
                                 ' With no custom title the title size is zero, so no space is
@@ -253,7 +253,7 @@ Partial Module BoxPlotModule
                             TitleWidth = .TitleWidth
 
                             'Variable Text
-                            Call AxisGeometry.TextDimensions(ltitle, .TWidth, .THeight, g)
+                            Call TextMeasurer.MeasureText(ltitle, .TWidth, .THeight, g)
                             If .THeight > Legend.MaxTHeight Then
                                 Legend.MaxTHeight = .THeight
                             End If

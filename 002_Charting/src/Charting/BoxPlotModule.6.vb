@@ -60,12 +60,12 @@ Partial Module BoxPlotModule
                         Case 1
                             plot.Legend.NumEntries += 1
                             If .CustomTitle = 1 Then
-                                AxisGeometry.MeasureTextLine(titleLine, .TitleWidth, .TitleHeight, g)
+                                TextMeasurer.MeasureText(titleLine, .TitleWidth, .TitleHeight, g)
                             Else : .TitleWidth = 0 : .TitleHeight = 0
                             End If
                             titleHeight = .TitleHeight
                             titleWidth = .TitleWidth
-                            AxisGeometry.MeasureTextLine(textLine, .TWidth, .THeight, g)
+                            TextMeasurer.MeasureText(textLine, .TWidth, .THeight, g)
                             If .THeight > plot.Legend.MaxTHeight Then : plot.Legend.MaxTHeight = .THeight
                             End If
                             textWidth = .TWidth
@@ -326,12 +326,12 @@ Partial Module BoxPlotModule
                         Case 1
                             legend.NumEntries += 1
                             If .CustomTitle = 1 Then
-                                AxisGeometry.MeasureTextLine(titleLine, .TitleWidth, .TitleHeight, g)
+                                TextMeasurer.MeasureText(titleLine, .TitleWidth, .TitleHeight, g)
                             Else : .TitleWidth = 0 : .TitleHeight = 0
                             End If
                             titleHeight = .TitleHeight
                             titleWidth = .TitleWidth
-                            AxisGeometry.MeasureTextLine(textLine, .TWidth, .THeight, g)
+                            TextMeasurer.MeasureText(textLine, .TWidth, .THeight, g)
                             If .THeight > legend.MaxTHeight Then : legend.MaxTHeight = .THeight
                             End If
                             textWidth = .TWidth

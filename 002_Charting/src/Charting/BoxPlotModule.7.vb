@@ -166,7 +166,7 @@ Partial Module BoxPlotModule
                                 plot.Legend.NumEntries = plot.Legend.NumEntries + 1
                                 If plot.Legend.TLab(labelIndex).CustomTitle = 1 Then
                                     'Compute the size of the title
-                                    AxisGeometry.MeasureText(titleText, plot.Legend.TLab(labelIndex).TitleWidth, plot.Legend.TLab(labelIndex).TitleHeight, g)
+                                    TextMeasurer.MeasureText(titleText, plot.Legend.TLab(labelIndex).TitleWidth, plot.Legend.TLab(labelIndex).TitleHeight, g)
                                 Else
                                     ' Without a custom title the stored title size is zeroed, so
                                     ' passes 2 and 3 add no title space for this label.
@@ -176,7 +176,7 @@ Partial Module BoxPlotModule
                                 titleHeight = plot.Legend.TLab(labelIndex).TitleHeight
                                 titleWidth = plot.Legend.TLab(labelIndex).TitleWidth
                                 'Compute the text size
-                                AxisGeometry.MeasureText(legendText, plot.Legend.TLab(labelIndex).TWidth, plot.Legend.TLab(labelIndex).THeight, g)
+                                TextMeasurer.MeasureText(legendText, plot.Legend.TLab(labelIndex).TWidth, plot.Legend.TLab(labelIndex).THeight, g)
                                 ' MaxTHeight only grows here. By pass 3 it holds the tallest label
                                 ' text of the whole legend and sets the indent of shorter text.
                                 If plot.Legend.TLab(labelIndex).THeight > plot.Legend.MaxTHeight Then plot.Legend.MaxTHeight = plot.Legend.TLab(labelIndex).THeight
@@ -478,7 +478,7 @@ Partial Module BoxPlotModule
                                                 ' titleHeight and titleWidth.
                                                 If plot.Legend.TLab(labelIndex).CustomTitle = 1 Then
                                                     'Compute the size of the title
-                                                    AxisGeometry.MeasureText(titleText, plot.Legend.TLab(labelIndex).TitleWidth, plot.Legend.TLab(labelIndex).TitleHeight, g)
+                                                    TextMeasurer.MeasureText(titleText, plot.Legend.TLab(labelIndex).TitleWidth, plot.Legend.TLab(labelIndex).TitleHeight, g)
                                                 Else
                                                     plot.Legend.TLab(labelIndex).TitleWidth = 0
                                                     plot.Legend.TLab(labelIndex).TitleHeight = 0
@@ -492,7 +492,7 @@ Partial Module BoxPlotModule
                                                     titleWidth = 0
                                                 End If
                                                 'Compute the text size
-                                                AxisGeometry.MeasureText(legendText, plot.Legend.TLab(labelIndex).TWidth, plot.Legend.TLab(labelIndex).THeight, g)
+                                                TextMeasurer.MeasureText(legendText, plot.Legend.TLab(labelIndex).TWidth, plot.Legend.TLab(labelIndex).THeight, g)
                                                 If plot.Legend.TLab(labelIndex).THeight > plot.Legend.MaxTHeight Then plot.Legend.MaxTHeight = plot.Legend.TLab(labelIndex).THeight
                                                 textWidth = plot.Legend.TLab(labelIndex).TWidth
                                                 textHeight = plot.Legend.TLab(labelIndex).THeight
@@ -734,7 +734,7 @@ Partial Module BoxPlotModule
                                                 plot.Legend.NumEntries = plot.Legend.NumEntries + 1
                                                 If plot.Legend.TLab(labelIndex).CustomTitle = 1 Then
                                                     'Compute the size of the title
-                                                    AxisGeometry.MeasureText(titleText, plot.Legend.TLab(labelIndex).TitleWidth, plot.Legend.TLab(labelIndex).TitleHeight, g)
+                                                    TextMeasurer.MeasureText(titleText, plot.Legend.TLab(labelIndex).TitleWidth, plot.Legend.TLab(labelIndex).TitleHeight, g)
                                                 Else
                                                     plot.Legend.TLab(labelIndex).TitleWidth = 0
                                                     plot.Legend.TLab(labelIndex).TitleHeight = 0
@@ -748,7 +748,7 @@ Partial Module BoxPlotModule
                                                     titleWidth = 0
                                                 End If
                                                 'Compute the text size
-                                                AxisGeometry.MeasureText(legendText, plot.Legend.TLab(labelIndex).TWidth, plot.Legend.TLab(labelIndex).THeight, g)
+                                                TextMeasurer.MeasureText(legendText, plot.Legend.TLab(labelIndex).TWidth, plot.Legend.TLab(labelIndex).THeight, g)
                                                 If plot.Legend.TLab(labelIndex).THeight > plot.Legend.MaxTHeight Then plot.Legend.MaxTHeight = plot.Legend.TLab(labelIndex).THeight
                                                 textWidth = plot.Legend.TLab(labelIndex).TWidth
                                                 textHeight = plot.Legend.TLab(labelIndex).THeight

@@ -244,11 +244,11 @@ Partial Module BoxPlotModule
                         End If
                         With BPD.Axis(horz)
                             XTemp = ScaleConverter.DataScale(CDbl(BPD.ExtraSymbols.Ref(I).LocationX), .Scale, .LogBaseId)
-                            X = CSng(AxisGeometry.ScaleToPixel(XTemp, XTemp, .Intercept, .Slope))
+                            X = CSng(AxisGeometry.ToPixel(XTemp, XTemp, .Intercept, .Slope))
                         End With
                         With BPD.Axis(vert)
                             YTemp = ScaleConverter.DataScale(CDbl(BPD.ExtraSymbols.Ref(I).LocationY), .Scale, .LogBaseId)
-                            Y = CSng(AxisGeometry.ScaleToPixel(YTemp, YTemp, .Intercept, .Slope))
+                            Y = CSng(AxisGeometry.ToPixel(YTemp, YTemp, .Intercept, .Slope))
                         End With
 
                         ' The rotated branch passes the pixel values in reverse order, to match

@@ -1751,7 +1751,7 @@ Partial Module ChartAxisHelpers
                     Axis.Ref.LabWidth = 0
                     For LX = 1 To Axis.Ref.MajorCount
                         Axis.Ref.Label.Text = Axis.Ref.RefLab(LX)
-                        AxisGeometry.MeasureText(Axis.Ref.Label, TextWidth, TextHeight, g)
+                        TextMeasurer.MeasureText(Axis.Ref.Label, TextWidth, TextHeight, g)
                         If Axis.Ref.LabWidth < TextWidth Then
                             Axis.Ref.LabWidth = TextWidth
                         End If
@@ -1816,7 +1816,7 @@ Partial Module ChartAxisHelpers
                             ' Exponents are measured at half the font size, and the size is put
                             ' back afterwards.
                             Axis.Ref.Label.Font.Size = CInt(Axis.Ref.Label.Font.Size * 0.5)
-                            AxisGeometry.MeasureText(Axis.Ref.Label, TextWidth, TextHeight, g)
+                            TextMeasurer.MeasureText(Axis.Ref.Label, TextWidth, TextHeight, g)
                             Axis.Ref.Label.Font.Size = CInt(Ly1)
                             If MaxLabWidth < TextWidth Then
                                 MaxLabWidth = TextWidth
@@ -1834,7 +1834,7 @@ Partial Module ChartAxisHelpers
                 If Axis.LogFormat = 0 Then
                     For LX = 1 To Axis.Ref.MajorCount
                         Axis.Ref.Label.Text = Axis.Ref.RefLab(LX)
-                        AxisGeometry.MeasureText(Axis.Ref.Label, TextWidth, TextHeight, g)
+                        TextMeasurer.MeasureText(Axis.Ref.Label, TextWidth, TextHeight, g)
                         If Axis.Ref.LabWidth < TextWidth Then
                             Axis.Ref.LabWidth = TextWidth
                         End If
@@ -1845,7 +1845,7 @@ Partial Module ChartAxisHelpers
                 Else
                     f = Axis.LogBaseId + 2
                     Axis.Ref.Label.Text = f.ToString()
-                    AxisGeometry.MeasureText(Axis.Ref.Label, TextWidth, TextHeight, g)
+                    TextMeasurer.MeasureText(Axis.Ref.Label, TextWidth, TextHeight, g)
                     ' The width for exponent labels is the base text plus the widest half-size
                     ' exponent.
                     Axis.Ref.LabWidth = TextWidth + MaxLabWidth
@@ -1908,7 +1908,7 @@ Partial Module ChartAxisHelpers
                     Axis.Ref.LabWidth = 0
                     For LX = 1 To Axis.Ref.MajorCount
                         Axis.Ref.Label.Text = Axis.Ref.RefLab(LX)
-                        AxisGeometry.MeasureText(Axis.Ref.Label, TextWidth, TextHeight, g)
+                        TextMeasurer.MeasureText(Axis.Ref.Label, TextWidth, TextHeight, g)
                         If Axis.Ref.LabWidth < TextWidth Then
                             Axis.Ref.LabWidth = TextWidth
                         End If
@@ -1964,7 +1964,7 @@ Partial Module ChartAxisHelpers
                             Axis.Ref.Label.Text = NumLab.ToString()
                             Ly1 = Axis.Ref.Label.Font.Size
                             Axis.Ref.Label.Font.Size = CInt(Axis.Ref.Label.Font.Size * 0.5)
-                            AxisGeometry.MeasureText(Axis.Ref.Label, TextWidth, TextHeight, g)
+                            TextMeasurer.MeasureText(Axis.Ref.Label, TextWidth, TextHeight, g)
                             Axis.Ref.Label.Font.Size = CInt(Ly1)
                             If MaxLabWidth < TextWidth Then
                                 MaxLabWidth = TextWidth
@@ -1982,7 +1982,7 @@ Partial Module ChartAxisHelpers
                 If Axis.LogFormat = 0 Then
                     For LX = 1 To Axis.Ref.MajorCount
                         Axis.Ref.Label.Text = Axis.Ref.RefLab(LX)
-                        AxisGeometry.MeasureText(Axis.Ref.Label, TextWidth, TextHeight, g)
+                        TextMeasurer.MeasureText(Axis.Ref.Label, TextWidth, TextHeight, g)
                         If Axis.Ref.LabWidth < TextWidth Then
                             Axis.Ref.LabWidth = TextWidth
                         End If
@@ -1993,7 +1993,7 @@ Partial Module ChartAxisHelpers
                 Else
                     f = Axis.LogBaseId + 2
                     Axis.Ref.Label.Text = f.ToString()
-                    AxisGeometry.MeasureText(Axis.Ref.Label, TextWidth, TextHeight, g)
+                    TextMeasurer.MeasureText(Axis.Ref.Label, TextWidth, TextHeight, g)
                     Axis.Ref.LabWidth = TextWidth + MaxLabWidth
                     Axis.Ref.LabHeight = TextHeight
                 End If

@@ -638,7 +638,7 @@ Partial Module ChartHelpers
                     TextLine.Font.Size = FontSize
                     TextLine.Text = .Shape.Text
                     ' Only the width W is returned. H is not used.
-                    Call AxisGeometry.GetDimensions(TextLine, W, H, Graph)
+                    Call TextMeasurer.MeasureText(TextLine, W, H, Graph)
                     MeasureSymbolSize = W
                 Else
                     MeasureSymbolSize = 0

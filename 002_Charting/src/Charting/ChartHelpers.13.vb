@@ -209,10 +209,10 @@ Partial Module ChartHelpers
             xRight = AxisRangeCalculator.TransformValue(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)   'Xright
 
             'calculate maximum and minimum pixel values for data frames
-            pixYMin = AxisGeometry.CalcPixel(yMin, yMin, plot.Axis(0).Intercept, plot.Axis(0).Slope)
-            pixYMax = AxisGeometry.CalcPixel(yMax, yMax, plot.Axis(0).Intercept, plot.Axis(0).Slope)
-            pixXLeft = AxisGeometry.CalcPixel(xLeft, xLeft, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-            pixXRight = AxisGeometry.CalcPixel(xRight, xRight, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            pixYMin = AxisGeometry.ToPixel(yMin, yMin, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            pixYMax = AxisGeometry.ToPixel(yMax, yMax, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+            pixXLeft = AxisGeometry.ToPixel(xLeft, xLeft, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+            pixXRight = AxisGeometry.ToPixel(xRight, xRight, plot.Axis(2).Intercept, plot.Axis(2).Slope)
 
             barActive = 0
             'if the user chooses bars or lines, then set up barlines
@@ -321,8 +321,8 @@ Partial Module ChartHelpers
                 If ((xValue <> -1.7E+308) And (yValue <> -1.7E+308)) Then
 
                     'capture x and y pixel positions
-                    xPixF = AxisGeometry.CalcPixel(xValue, xValue, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-                    yPixF = AxisGeometry.CalcPixel(yValue, yValue, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+                    xPixF = AxisGeometry.ToPixel(xValue, xValue, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+                    yPixF = AxisGeometry.ToPixel(yValue, yValue, plot.Axis(0).Intercept, plot.Axis(0).Slope)
                     ' The Single pixel positions are rounded to whole pixels here.
                     xPix = xPixF
                     yPix = yPixF

@@ -429,8 +429,8 @@ Partial Friend Module ChartHelpers
                     Value = CDbl(Plot.ExtraSymbols.Ref(j).LocationY)
                     y = AxisRangeCalculator.TransformValue(Value, Plot.Axis(0).Scale, Plot.Axis(0).LogBaseId)
                     Dim lx, ly As Integer
-                    lx = CInt(AxisGeometry.CalcPixel(x, x, Plot.Axis(2).Intercept, Plot.Axis(2).Slope))
-                    ly = CInt(AxisGeometry.CalcPixel(y, y, Plot.Axis(0).Intercept, Plot.Axis(0).Slope))
+                    lx = CInt(AxisGeometry.ToPixel(x, x, Plot.Axis(2).Intercept, Plot.Axis(2).Slope))
+                    ly = CInt(AxisGeometry.ToPixel(y, y, Plot.Axis(0).Intercept, Plot.Axis(0).Slope))
                     ' Symbols whose pixel position falls outside the axis bounds are skipped. The
                     ' edges count as inside.
                     If (xMin <= lx And lx <= xMax) Then

@@ -27,8 +27,8 @@ Partial Module ChartHelpers
                     ' Axis(0). Swapping the indices would place the symbols on the wrong axes.
                     ax0 = AxisRangeCalculator.TransformValue(CDbl(D.ExtraSymbols.Ref(n).LocationX), D.Axis(2).Scale, D.Axis(2).LogBaseId)
                     ay0 = AxisRangeCalculator.TransformValue(CDbl(D.ExtraSymbols.Ref(n).LocationY), D.Axis(0).Scale, D.Axis(0).LogBaseId)
-                    ax = CInt(AxisGeometry.RealPos(ax0, ax0, D.Axis(2).Intercept, D.Axis(2).Slope))
-                    ay = CInt(AxisGeometry.RealPos(ay0, ay0, D.Axis(0).Intercept, D.Axis(0).Slope))
+                    ax = CInt(AxisGeometry.ToPixel(ax0, ax0, D.Axis(2).Intercept, D.Axis(2).Slope))
+                    ay = CInt(AxisGeometry.ToPixel(ay0, ay0, D.Axis(0).Intercept, D.Axis(0).Slope))
                     ' A symbol whose pixel position falls outside the plot rectangle is skipped
                     ' entirely, not clipped.
                     If (xa <= ax And ax <= xb) AndAlso (ya <= ay And ay <= yb) Then
@@ -58,8 +58,8 @@ Partial Module ChartHelpers
                     ' Same mapping as the bar/area plot: Axis(2) for X and Axis(0) for Y.
                     ax0 = AxisRangeCalculator.TransformValue(CDbl(D.ExtraSymbols.Ref(n).LocationX), D.Axis(2).Scale, D.Axis(2).LogBaseId)
                     ay0 = AxisRangeCalculator.TransformValue(CDbl(D.ExtraSymbols.Ref(n).LocationY), D.Axis(0).Scale, D.Axis(0).LogBaseId)
-                    ax = CInt(AxisGeometry.RealPos(ax0, ax0, D.Axis(2).Intercept, D.Axis(2).Slope))
-                    ay = CInt(AxisGeometry.RealPos(ay0, ay0, D.Axis(0).Intercept, D.Axis(0).Slope))
+                    ax = CInt(AxisGeometry.ToPixel(ax0, ax0, D.Axis(2).Intercept, D.Axis(2).Slope))
+                    ay = CInt(AxisGeometry.ToPixel(ay0, ay0, D.Axis(0).Intercept, D.Axis(0).Slope))
                     ' Symbols outside the plot rectangle are skipped.
                     If (xa <= ax And ax <= xb) AndAlso (ya <= ay And ay <= yb) Then
                         LineRenderer.DrawSymbol(D.ExtraSymbols.Group(n), ax, ay, g)

@@ -352,7 +352,7 @@ Partial Module ContourRenderer
         Dim TLabHeight As Integer
         Dim TLabWidth As Integer
 
-        AxisGeometry.CalcText(ContourPlot.Axis(0).Label, TLabHeight, TLabWidth, g)
+        TextMeasurer.MeasureText(ContourPlot.Axis(0).Label, TLabHeight, TLabWidth, g)
 
         'Add height to the left of the axis
         ContourPlot.Meta.AxisLoc(0) += ContourPlot.Axis(0).Label.MarginAbove(RotationNdx)
@@ -499,7 +499,7 @@ Partial Module ContourRenderer
         Dim TLabHeight As Integer
         Dim TLabWidth As Integer
 
-        AxisGeometry.CalcText(ContourPlot.Axis(1).Label, TLabHeight, TLabWidth, g)
+        TextMeasurer.MeasureText(ContourPlot.Axis(1).Label, TLabHeight, TLabWidth, g)
 
         'add to size of graph for the right axis label
         i += ContourPlot.Axis(1).Label.MarginAbove(RotationNdx)
@@ -862,7 +862,7 @@ Partial Module ContourRenderer
 
       Dim textwidth, textheight As Integer
 
-      AxisGeometry.CalcText(ContourPlot.Axis(0).Label, textwidth, textheight, g)
+      TextMeasurer.MeasureText(ContourPlot.Axis(0).Label, textwidth, textheight, g)
 
       'Align the label vertically
       Select Case ContourPlot.Axis(0).Label.HortAlign(j)
@@ -890,7 +890,7 @@ Partial Module ContourRenderer
 
       Dim textwidth, textheight As Integer
 
-      AxisGeometry.CalcText(ContourPlot.Axis(1).Label, textwidth, textheight, g)
+      TextMeasurer.MeasureText(ContourPlot.Axis(1).Label, textwidth, textheight, g)
 
       'Align the label vertically
       Select Case ContourPlot.Axis(1).Label.HortAlign(j)

@@ -249,7 +249,7 @@ Partial Module ContourRenderer
                 R.Format.Make_OutNumberFormatString()
                 TempStr = Format(ContourVal, R.Format.OutNumberFormatString)
                 T.Text = TempStr
-                AxisGeometry.RetrieveTextParms(T, LenX, LenY, GraphDevice)
+                TextMeasurer.MeasureText(T, LenX, LenY, GraphDevice)
                 YShift = R.RefVals(0).RefValTxt.ShiftV(0)
                 XShift = R.RefVals(0).RefValTxt.ShiftH(0)
                 Rotate = R.RefVals(0).RefValTxt.Rotation(0)

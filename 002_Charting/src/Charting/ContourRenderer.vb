@@ -322,7 +322,7 @@ Friend Sub RenderContour( _
             ' Label.Text is overwritten for each value so it can be measured. After the loop it
             ' holds the last label.
             e.GradientLegend.Label.Text = e.GradientLegend.GradientLabels(i)
-            AxisGeometry.TextWidthHeight1(e.GradientLegend.Label, xs, ys, gr)
+            TextMeasurer.MeasureText(e.GradientLegend.Label, xs, ys, gr)
 
             If xs > e.GradientLegend.LabelMaxLength Then e.GradientLegend.LabelMaxLength = xs
             If ys > e.GradientLegend.LabelMaxHeight Then e.GradientLegend.LabelMaxHeight = ys

@@ -173,8 +173,8 @@ Partial Module KMPlotHelpers
                                     Code = Math.Abs(.Censor)
                                     'convert to screen coords
                                     If XBreak1 <> -1.7E+308 And YBreak1 <> -1.7E+308 Then
-                                        PXValue = AxisGeometry.ValueToPixel(XBreak1, XBreak1, P.Axis(2).Intercept, P.Axis(2).Slope)
-                                        PYValue = AxisGeometry.ValueToPixel(YBreak1, YBreak1, P.Axis(0).Intercept, P.Axis(0).Slope)
+                                        PXValue = AxisGeometry.ToPixel(XBreak1, XBreak1, P.Axis(2).Intercept, P.Axis(2).Slope)
+                                        PYValue = AxisGeometry.ToPixel(YBreak1, YBreak1, P.Axis(0).Intercept, P.Axis(0).Slope)
                                         PXVal = CInt(PXValue)
                                         PYVal = CInt(PYValue)
 
@@ -496,8 +496,8 @@ Partial Module KMPlotHelpers
                     If LineRenderer.IsInPlotArea(CDbl(.LocationX), CDbl(.LocationY), P.Meta) = True Then
                         XBreak1 = AxisRangeCalculator.TransformValue(CDbl(.LocationX), P.Axis(2).Scale, P.Axis(2).LogBaseId)
                         YBreak1 = AxisRangeCalculator.TransformValue(CDbl(.LocationY), P.Axis(0).Scale, P.Axis(0).LogBaseId)
-                        PXVal = CInt(AxisGeometry.ValueToPixel(XBreak1, XBreak1, P.Axis(2).Intercept, P.Axis(2).Slope))
-                        PYVal = CInt(AxisGeometry.ValueToPixel(YBreak1, YBreak1, P.Axis(0).Intercept, P.Axis(0).Slope))
+                        PXVal = CInt(AxisGeometry.ToPixel(XBreak1, XBreak1, P.Axis(2).Intercept, P.Axis(2).Slope))
+                        PYVal = CInt(AxisGeometry.ToPixel(YBreak1, YBreak1, P.Axis(0).Intercept, P.Axis(0).Slope))
                         LineRenderer.DrawSymbol(P.ExtraSymbols.Group(i), PXVal, PYVal, g)
                     End If
                 End If

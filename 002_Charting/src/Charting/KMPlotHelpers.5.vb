@@ -288,7 +288,7 @@ Partial Module KMPlotHelpers
 			End If
 
 			'Txt to get width and height
-			AxisGeometry.DoTextGetWH(label, textWidth, textHeight, gr)
+			TextMeasurer.MeasureText(label, textWidth, textHeight, gr)
 
 			If groups(groupIdx).CustomLayout = Enums._YesNo.Yes Then
 				shiftV = groups(groupIdx).RefValTxt.ShiftV(0)

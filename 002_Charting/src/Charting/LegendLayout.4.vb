@@ -124,7 +124,7 @@ Partial Module LegendLayout
                         legend.NumEntries = legend.NumEntries + 1
                         'get title text dimensions
                         If legend.GLab(groupId).CustomTitle = 1 Then
-                            AxisGeometry.MeasureText(titleLine, legend.GLab(groupId).TitleWidth, legend.GLab(groupId).TitleHeight, gr)
+                            TextMeasurer.MeasureText(titleLine, legend.GLab(groupId).TitleWidth, legend.GLab(groupId).TitleHeight, gr)
                         Else
                             ' An entry without a custom title takes up no title space.
                             legend.GLab(groupId).TitleWidth = 0
@@ -133,7 +133,7 @@ Partial Module LegendLayout
                         titleHeight = legend.GLab(groupId).TitleHeight
                         titleWidth = legend.GLab(groupId).TitleWidth
                         'get text dimensions
-                        AxisGeometry.MeasureText(textLine, legend.GLab(groupId).TWidth, legend.GLab(groupId).THeight, gr)
+                        TextMeasurer.MeasureText(textLine, legend.GLab(groupId).TWidth, legend.GLab(groupId).THeight, gr)
                         'find max text height
                         If legend.GLab(groupId).THeight > legend.MaxTHeight Then legend.MaxTHeight = legend.GLab(groupId).THeight
                         textWidth = legend.GLab(groupId).TWidth

@@ -124,7 +124,7 @@ Namespace Charting
                                 Legend.NumEntries = Legend.NumEntries + 1
 
                                 If .CustomTitle = 1 Then
-                                    AxisGeometry.CalcTextBoxDim(TLStructTitle, .TitleWidth, .TitleHeight, gr)
+                                    TextMeasurer.MeasureText(TLStructTitle, .TitleWidth, .TitleHeight, gr)
                                 Else
                                     .TitleWidth = 0
                                     .TitleHeight = 0
@@ -132,7 +132,7 @@ Namespace Charting
                                 TitleHeight = .TitleHeight
                                 TitleWidth = .TitleWidth
 
-                                AxisGeometry.CalcTextBoxDim(TLStructCheck, .TWidth, .THeight, gr)
+                                TextMeasurer.MeasureText(TLStructCheck, .TWidth, .THeight, gr)
                                 If .THeight > Legend.MaxTHeight Then
                                     Legend.MaxTHeight = .THeight
                                 End If

@@ -240,14 +240,14 @@ Partial Module LegendLayout
                         Case 1
                             L.NumEntries = L.NumEntries + 1
                             If .CustomTitle = 1 Then
-                                Call AxisGeometry.MeasureText(ctb, .TitleWidth, .TitleHeight, G)
+                                Call TextMeasurer.MeasureText(ctb, .TitleWidth, .TitleHeight, G)
                             Else
                                 .TitleWidth = 0
                                 .TitleHeight = 0
                             End If
                             TitleH = .TitleHeight
                             TitleW = .TitleWidth
-                            Call AxisGeometry.MeasurePieText(cs1, .TWidth, .THeight, G)
+                            Call TextMeasurer.MeasureText(cs1, .TWidth, .THeight, G)
                             If .THeight > L.MaxTHeight Then
                                 L.MaxTHeight = .THeight
                             End If
@@ -400,8 +400,8 @@ Partial Module LegendLayout
                             End If
                             PieChartSlice = CSng(Math.Abs(D(K).Y))
                             If (X <> -1.7E+308) And (Y <> -1.7E+308) Then
-                                YY3 = CSng(AxisGeometry.ValueToPixel(X, X, Pie.Axis(2).Intercept, Pie.Axis(2).Slope))
-                                YY4 = CSng(AxisGeometry.ValueToPixel(Y, Y, Pie.Axis(0).Intercept, Pie.Axis(0).Slope))
+                                YY3 = CSng(AxisGeometry.ToPixel(X, X, Pie.Axis(2).Intercept, Pie.Axis(2).Slope))
+                                YY4 = CSng(AxisGeometry.ToPixel(Y, Y, Pie.Axis(0).Intercept, Pie.Axis(0).Slope))
                                 ' Slice sweep is proportional to its share of the absolute total.
                                 ' For example, 25 of 100 gives 90 degrees.
                                 ThetaAngle = CSng(360 * PieChartSlice / Sum1)
@@ -539,15 +539,15 @@ Partial Module LegendLayout
             L.VertPosition = L.VertPosition + LT.MarginAbove(LT.LayType)
             Select Case ID
                 Case 1
-                    Call AxisGeometry.MeasureText(LT, T1, Y1, G)
+                    Call TextMeasurer.MeasureText(LT, T1, Y1, G)
                     ' The title height includes both margins, so entry placement can add
                     ' THeightTitle without reading the title margins again.
                     L.THeightTitle = Y1 + LT.MarginAbove(LT.LayType) + LT.MarginBelow(LT.LayType)
                     L.TWidthTitle = T1
                 Case 2
-                    Call AxisGeometry.MeasureText(LT, T1, Y1, G)
+                    Call TextMeasurer.MeasureText(LT, T1, Y1, G)
                 Case 3
-                    Call AxisGeometry.MeasureText(LT, T1, Y1, G)
+                    Call TextMeasurer.MeasureText(LT, T1, Y1, G)
                     T1 = MathHelper.ScaleValue(L.Width - L.MarginInside(0) - L.MarginInside(1), L.TWidthTitle)
                     Call AxisRangeCalculator.DrawText(LT, T1, Y1, CInt(L.Left + L.HortPosition), L.VertPosition, 1, G)
             End Select
@@ -559,14 +559,14 @@ Partial Module LegendLayout
             L.VertPosition = L.VertPosition + LT1.MarginAbove(LT1.LayType)
             Select Case ID
                 Case 1
-                    Call AxisGeometry.MeasureText(LT1, T1, Y1, G)
+                    Call TextMeasurer.MeasureText(LT1, T1, Y1, G)
                     ' The second title adds its height and margins to the first title's total.
                     L.THeightTitle = L.THeightTitle + (Y1 + LT1.MarginAbove(LT1.LayType) + LT1.MarginBelow(LT1.LayType))
                     L.TWidthTitle = MathHelper.ScaleValue(T1, L.TWidthTitle)
                 Case 2
-                    Call AxisGeometry.MeasureText(LT1, T1, Y1, G)
+                    Call TextMeasurer.MeasureText(LT1, T1, Y1, G)
                 Case 3
-                    Call AxisGeometry.MeasureText(LT1, T1, Y1, G)
+                    Call TextMeasurer.MeasureText(LT1, T1, Y1, G)
                     T1 = MathHelper.ScaleValue(L.Width - L.MarginInside(0) - L.MarginInside(1), L.TWidthTitle)
                     Call AxisRangeCalculator.DrawText(LT1, T1, Y1, CInt(L.Left + L.HortPosition), L.VertPosition, 1, G)
             End Select

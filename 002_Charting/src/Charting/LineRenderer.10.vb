@@ -198,7 +198,7 @@ Partial Module LineRenderer
                 Dim sngHtext As Single
 
                 'set text height
-                AxisGeometry.MeasureText _
+                TextMeasurer.MeasureText _
                  (textLine, sngWtext, _
                   sngHtext, gr)
 
@@ -227,7 +227,7 @@ Partial Module LineRenderer
             Dim sngHtext, sngWtext As Single
 
             'set text height
-            AxisGeometry.MeasureText _
+            TextMeasurer.MeasureText _
                  (textLine, sngWtext, sngHtext, gr)
 
             Dim intH, intV As Integer
@@ -308,7 +308,7 @@ Partial Module LineRenderer
             Dim sngHtext, sngWtext As Single
 
             'set text height
-            AxisGeometry.MeasureText _
+            TextMeasurer.MeasureText _
                   (textLine, sngHtext, sngWtext, gr)
 
             Dim intH, intV As Integer
@@ -446,7 +446,7 @@ Partial Module LineRenderer
             Dim sngHtext, sngWtext As Single
 
             'set text height
-            AxisGeometry.MeasureText _
+            TextMeasurer.MeasureText _
                  (textLine, sngWtext, sngHtext, gr)
 
             Dim leftPos As Single = posX - sngWtext / 2
@@ -500,7 +500,7 @@ Partial Module LineRenderer
             Dim sngHtext, sngWtext As Single
 
             'set text height
-            AxisGeometry.MeasureText _
+            TextMeasurer.MeasureText _
                  (textLine, sngWtext, sngHtext, gr)
 
             'define text location

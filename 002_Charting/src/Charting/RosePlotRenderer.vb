@@ -2258,7 +2258,7 @@ Partial Module RosePlotRenderer
             Else
                 labelLine.Text = Format(scaleMax * magnitudeIndex / plot.NumMagnitudeCircles, plot.MagnitudeLabelFormat.OutNumberFormatString)
             End If
-            AxisGeometry.MeasureTextLine(labelLine, textWidth, textHeight, canvas)
+            TextMeasurer.MeasureText(labelLine, textWidth, textHeight, canvas)
             Select Case plot.InteriorObjects
                 Case 2
                     ' Same radius rule as DrawMagnitudeCircles, so each label sits on its circle.
@@ -2369,7 +2369,7 @@ Partial Module RosePlotRenderer
             End Select
             labelLine.HortAlign(0) = 0
             labelLine.VertAlign(0) = 0
-            AxisGeometry.MeasureTextLine(labelLine, textWidth, textHeight, canvas)
+            TextMeasurer.MeasureText(labelLine, textWidth, textHeight, canvas)
             ' The outward push depends on the screen angle, not the displayed value, so it uses
             ' tickAngle plus ReferenceAngle. For the other direction it mirrors the same way as
             ' the text.
