@@ -150,6 +150,17 @@ Partial Module LineRenderer
         Next
     End Sub
 
+    ''' <summary>ClipPolygonToAxes for points 0..lastIndex given as pixel points.</summary>
+    Friend Sub ClipPolygonToAxes(ByVal lastIndex As Integer, ByVal points() As Point, ByVal meta As ChartStructures.MetaType, ByRef contours As ContourSet)
+        Dim xValues(lastIndex) As Integer
+        Dim yValues(lastIndex) As Integer
+        For index As Integer = 0 To lastIndex
+            xValues(index) = points(index).X
+            yValues(index) = points(index).Y
+        Next
+        ClipPolygonToAxes(lastIndex, xValues, yValues, meta, contours)
+    End Sub
+
     ''' <summary>
     ''' Same clipping as ClipPolygonToBounds, but in integer pixel coordinates against the rectangle
     ''' formed by the axis locations. Points are read from index 0 through lastIndex.
@@ -377,8 +388,97 @@ Partial Module LineRenderer
         End Function
     End Structure
 
+    ''' <summary>
+    ''' The fill "change all" choice: whether fills and transparency change, how (saved groups, one custom fill or
+    ''' the defaults) and the custom fill format.
+    ''' </summary>
+    <Serializable()> _
+    Friend Structure FillChangeAllStructure
+        Implements ICloneable
+        Dim Initialized As Boolean
+        Dim FillActive As Boolean
+        Dim TransparencyActive As Boolean
+        Dim FillChangeType As _ObjectFillChangeAllType
+        Dim FillFmt As FillFormatStructure
+
+        ''' <summary>First use: fills and transparency change, from the saved groups when there are groups, else from the defaults.</summary>
+        Friend Sub Initialize(ByVal hasGroups As Boolean)
+            Initialized = True
+            FillActive = True
+            TransparencyActive = True
+            FillChangeType = If(hasGroups, _ObjectFillChangeAllType.Groups, _ObjectFillChangeAllType.Defaults)
+            FillFmt.Initialize(Color.Black, 0)
+        End Sub
+
+        Private Function ICloneable_Clone() As Object Implements System.ICloneable.Clone
+            Return Clone()
+        End Function
+
+        Friend Function Clone() As Object
+            Dim temp As FillChangeAllStructure
+            temp.Initialized = Initialized
+            temp.FillActive = FillActive
+            temp.TransparencyActive = TransparencyActive
+            temp.FillChangeType = FillChangeType
+            temp.FillFmt = CType(FillFmt.Clone, FillFormatStructure)
+            Return temp
+        End Function
+    End Structure
+
 #End Region
 
+
+    ''' <summary>One connected piece of a clipped line: its points in pixels (PointsF and the rounded Points).</summary>
+    Friend Structure ContourPiece
+        Public PointCount As Integer
+        Public LastIndex As Integer
+        Public PointsF() As PointF
+        Public Points() As Point
+        Public Bounds As ChartStructures.XYMinMaxType
+    End Structure
+
+    ''' <summary>The pieces (Contours(1) to Contours(ContourCount)) that clipping a line to the plot area leaves.</summary>
+    Friend Structure ContourSet
+        Public ContourCount As Integer
+        Public Contours() As ContourPiece
+        Public Bounds As ChartStructures.XYMinMaxType
+    End Structure
+
+    ''' <summary>
+    ''' Adds the data point (x, y), converted to pixels through the meta's slope and intercept of the X and Y axes,
+    ''' to the current piece; with the pen up it starts a new piece and puts the pen down.
+    ''' </summary>
+    Friend Sub AddContourPoint(ByVal x As Double, ByVal y As Double, ByRef penDown As Boolean, ByVal meta As ChartStructures.MetaType, ByRef contours As ContourSet)
+        AddAxisContourPoint(CSng(x * meta.Slope(meta.iX) + meta.Intercept(meta.iX)), CSng(y * meta.Slope(meta.iY) + meta.Intercept(meta.iY)), penDown, meta, contours)
+    End Sub
+
+    ''' <summary>Same as AddContourPoint for a point already in pixels.</summary>
+    Friend Sub AddAxisContourPoint(ByVal x As Single, ByVal y As Single, ByRef penDown As Boolean, ByVal meta As ChartStructures.MetaType, ByRef contours As ContourSet)
+        If Not penDown Then
+            contours.ContourCount += 1
+            ReDim Preserve contours.Contours(contours.ContourCount)
+            With contours.Contours(contours.ContourCount)
+                .PointCount = 0
+                .Bounds.XMin = Integer.MaxValue
+                .Bounds.XMax = Integer.MinValue
+                .Bounds.YMin = Integer.MaxValue
+                .Bounds.YMax = Integer.MinValue
+            End With
+            penDown = True
+        End If
+        With contours.Contours(contours.ContourCount)
+            ReDim Preserve .PointsF(.PointCount)
+            ReDim Preserve .Points(.PointCount)
+            .PointsF(.PointCount) = New PointF(x, y)
+            .Points(.PointCount) = New Point(CInt(x), CInt(y))
+            .PointCount += 1
+            .LastIndex = .PointCount - 1
+            If CInt(x) < .Bounds.XMin Then .Bounds.XMin = CInt(x)
+            If CInt(x) > .Bounds.XMax Then .Bounds.XMax = CInt(x)
+            If CInt(y) < .Bounds.YMin Then .Bounds.YMin = CInt(y)
+            If CInt(y) > .Bounds.YMax Then .Bounds.YMax = CInt(y)
+        End With
+    End Sub
 
 End Module
 End Namespace

@@ -372,8 +372,8 @@ Partial Module LineRenderer
 	End Sub
 
 	''' <summary>
-	''' Clipping can split the curve into several pieces, held in MinMax.Data(1) to
-	''' MinMax.Data(NumberOfPoints). The begin arrow goes only on the first piece and the end arrow
+	''' Clipping can split the curve into several pieces, held in MinMax.Contours(1) to
+	''' MinMax.Contours(ContourCount). The begin arrow goes only on the first piece and the end arrow
 	''' only on the last. An empty CustomLineCap clears a cap left on Pen1 by an earlier piece.
 	''' Pieces from 3 on keep the empty caps set at piece 2. With a single piece, the caps stay as
 	''' DrawStyledLine left them. Fewer than 2 vertices draws nothing.
@@ -385,12 +385,12 @@ Partial Module LineRenderer
 		Dim lpoints As LinePointsStructure
 		Dim Pen1 As System.Drawing.Pen
 		Dim MinMax As ContourSet
-		ClipPolygonToBounds(NumberOfVertices, xvertices, yvertices, MetaType, MinMax)
+		ClipPolygonToBounds(NumberOfVertices, xvertices, yvertices, -1.7E+308, -1.7E+308, -1.7E+308, -1.7E+308, MetaType, MinMax)
 		With lpoints
-			.BX1 = MathHelper.ScaleValue(MinMax.Limits.XMin, MathHelper.MinValue(MetaType.AxisLoc(0), MetaType.AxisLoc(1)))
-			.BY1 = MathHelper.ScaleValue(MinMax.Limits.YMin, MathHelper.MinValue(MetaType.AxisLoc(3), MetaType.AxisLoc(2)))
-			.BX2 = MathHelper.MinValue(MinMax.Limits.XMax, MathHelper.ScaleValue(MetaType.AxisLoc(0), MetaType.AxisLoc(1)))
-			.BY2 = MathHelper.MinValue(MinMax.Limits.YMax, MathHelper.ScaleValue(MetaType.AxisLoc(3), MetaType.AxisLoc(2)))
+			.BX1 = MathHelper.ScaleValue(MinMax.Bounds.XMin, MathHelper.MinValue(MetaType.AxisLoc(0), MetaType.AxisLoc(1)))
+			.BY1 = MathHelper.ScaleValue(MinMax.Bounds.YMin, MathHelper.MinValue(MetaType.AxisLoc(3), MetaType.AxisLoc(2)))
+			.BX2 = MathHelper.MinValue(MinMax.Bounds.XMax, MathHelper.ScaleValue(MetaType.AxisLoc(0), MetaType.AxisLoc(1)))
+			.BY2 = MathHelper.MinValue(MinMax.Bounds.YMax, MathHelper.ScaleValue(MetaType.AxisLoc(3), MetaType.AxisLoc(2)))
 			.X1 = .BX1
 			.X2 = .BX2
 			.Y1 = .BY1
@@ -401,12 +401,12 @@ Partial Module LineRenderer
 		g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
 		Const strt As Integer = 1
 		Dim iData As Integer
-		For iData = strt To MinMax.NumberOfPoints
-			If MinMax.NumberOfPoints > 1 Then
+		For iData = strt To MinMax.ContourCount
+			If MinMax.ContourCount > 1 Then
 				If iData = 1 Then
 					ChartHelpers.ApplyArrowCap(0, LineData.Style.BeginArrow, Pen1)
 					Pen1.CustomEndCap = New System.Drawing.Drawing2D.CustomLineCap(Nothing, New System.Drawing.Drawing2D.GraphicsPath(System.Drawing.Drawing2D.FillMode.Winding))
-				ElseIf iData = MinMax.NumberOfPoints Then
+				ElseIf iData = MinMax.ContourCount Then
 					Pen1.CustomStartCap = New System.Drawing.Drawing2D.CustomLineCap(Nothing, New System.Drawing.Drawing2D.GraphicsPath(System.Drawing.Drawing2D.FillMode.Winding))
 					ChartHelpers.ApplyArrowCap(1, LineData.Style.EndArrow, Pen1)
 				ElseIf iData = 2 Then
@@ -417,16 +417,16 @@ Partial Module LineRenderer
 			' Single-vertex pieces are skipped. LineFormatSymbol 0 draws a smooth curve, 1 a
 			' polyline, and any other value nothing. A drawing exception is swallowed so the
 			' remaining pieces still draw.
-			If MinMax.Data(iData).NumberOfPoints > 1 Then
+			If MinMax.Contours(iData).PointCount > 1 Then
 				Select Case LineFormatSymbol
 					Case 0
 						Try
-							g.DrawCurve(Pen1, MinMax.Data(iData).Vertex)
+							g.DrawCurve(Pen1, MinMax.Contours(iData).PointsF)
 						Catch ex As Exception
 						End Try
 					Case 1
 						Try
-							g.DrawLines(Pen1, MinMax.Data(iData).Vertex)
+							g.DrawLines(Pen1, MinMax.Contours(iData).PointsF)
 						Catch ex As Exception
 						End Try
 				End Select
@@ -503,11 +503,11 @@ Partial Module LineRenderer
 		ipoints(0) = p1
 		ipoints(1) = p2
 		ClipPolygonToAxes(1, ipoints, MetaType, MinMax)
-		If MinMax.NumberOfPoints = 1 Then
-			With MinMax.Data(1)
-				If .NumberOfPoints > 1 Then
-					DrawSimpleLine(Direction, .Vertex(0).X,
-								.Vertex(0).Y, .Vertex(1).X, .Vertex(1).Y,
+		If MinMax.ContourCount = 1 Then
+			With MinMax.Contours(1)
+				If .PointCount > 1 Then
+					DrawSimpleLine(Direction, .PointsF(0).X,
+								.PointsF(0).Y, .PointsF(1).X, .PointsF(1).Y,
 								GetLineFormat(LineData, FillData, Fillat), g)
 				End If
 			End With
@@ -527,11 +527,11 @@ Partial Module LineRenderer
 		ipoints(0) = p1
 		ipoints(1) = p2
 		ClipPolygonToAxes(1, ipoints, MetaType, MinMax)
-		If MinMax.NumberOfPoints = 1 Then
-			With MinMax.Data(1)
-				If .NumberOfPoints > 1 Then
-					DrawSimpleLine(Direction, .Vertex(0).X,
-								.Vertex(0).Y, .Vertex(1).X, .Vertex(1).Y,
+		If MinMax.ContourCount = 1 Then
+			With MinMax.Contours(1)
+				If .PointCount > 1 Then
+					DrawSimpleLine(Direction, .PointsF(0).X,
+								.PointsF(0).Y, .PointsF(1).X, .PointsF(1).Y,
 								GetLineFormat(LineData, FillData), g)
 				End If
 			End With

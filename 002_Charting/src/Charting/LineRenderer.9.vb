@@ -177,7 +177,7 @@ Partial Module LineRenderer
         NewHi = Integer.MaxValue
         XHi = Integer.MinValue
         YHi = Integer.MinValue
-        For k = 1 To PolySet.NumContours
+        For k = 1 To PolySet.ContourCount
             With PolySet.Contours(k)
                 If .Bounds.XMin < NewLo Then
                     NewLo = .Bounds.XMin
@@ -233,11 +233,11 @@ Partial Module LineRenderer
         i.XMax = Integer.MinValue : i.XMin = Integer.MaxValue : i.YMax = Integer.MinValue : i.YMin = Integer.MaxValue
         'define new polygon to return stitched polygons
         b = 0
-        For j = 1 To PolySet.NumContours
-            ' Each contour adds MaxIndex + 1 entries, because b is the count so far. Example:
-            ' contours with MaxIndex 3 and 4 give 4 and then 9 points, leaving b = 9.
-            ReDim Preserve NewPolygon(b + PolySet.Contours(j).MaxIndex)
-            For k = 0 To PolySet.Contours(j).MaxIndex
+        For j = 1 To PolySet.ContourCount
+            ' Each contour adds LastIndex + 1 entries, because b is the count so far. Example:
+            ' contours with LastIndex 3 and 4 give 4 and then 9 points, leaving b = 9.
+            ReDim Preserve NewPolygon(b + PolySet.Contours(j).LastIndex)
+            For k = 0 To PolySet.Contours(j).LastIndex
                 NewPolygon(b) = PolySet.Contours(j).Points(k)
                 b = b + 1
             Next k
@@ -255,7 +255,7 @@ Partial Module LineRenderer
             End If
         Next j
         ' If clipping leaves no contours, nothing is drawn and NewPolygon is still Nothing.
-        If PolySet.NumContours < 1 Then Exit Sub
+        If PolySet.ContourCount < 1 Then Exit Sub
         'have already selected points so do not check mask value
 
         FillPolygon(DrawFromPt, DrawThruPt, Shade, b, NewPolygon, i, g)
@@ -342,15 +342,15 @@ Partial Module LineRenderer
         If YMin = -1.7E+308 Then YMin = MetaVar.Min(1)
         If YMax = -1.7E+308 Then YMax = MetaVar.Max(1)
         'create an enclosed polygon object
-        BuildPolygonContours(TotalPts, X, Y, _
+        ClipPolygonToBounds(TotalPts, X, Y, _
             Xmin, Xmax, YMin, YMax, MetaVar, PolySet)
 
-        If PolySet.NumContours > 0 Then
+        If PolySet.ContourCount > 0 Then
 
-            ' Points is trimmed to NumPoints entries and NumPoints - 1 is passed as the last
+            ' Points is trimmed to PointCount entries and PointCount - 1 is passed as the last
             ' index. Only the first contour is filled.
-            ReDim Preserve PolySet.Contours(1).Points(PolySet.Contours(1).NumPoints - 1)
-            FillPolygon(0, Shade.Transparency, Shade.Fill, PolySet.Contours(1).NumPoints - 1, _
+            ReDim Preserve PolySet.Contours(1).Points(PolySet.Contours(1).PointCount - 1)
+            FillPolygon(0, Shade.Transparency, Shade.Fill, PolySet.Contours(1).PointCount - 1, _
                 PolySet.Contours(1).Points, PolySet.Contours(1).Bounds, g)
 
         End If
@@ -438,14 +438,14 @@ Partial Module LineRenderer
         End Select
 
         'create an enclosed polygon object
-        BuildPolygonContours(TotPts, _
+        ClipPolygonToBounds(TotPts, _
             CurveX, CurveY, Xmin, Xmax, YMin, YMax, MetaVar, PolySet)
 
-        If PolySet.NumContours > 0 Then
+        If PolySet.ContourCount > 0 Then
             'set arguments to fill the curve bounds to the first point
             'define settings to shade the polygon
-            ReDim Preserve PolySet.Contours(1).Points(PolySet.Contours(1).NumPoints - 1)
-            FillPolygon(0, Shade.Transparency, Shade.Fill, PolySet.Contours(1).NumPoints - 1, _
+            ReDim Preserve PolySet.Contours(1).Points(PolySet.Contours(1).PointCount - 1)
+            FillPolygon(0, Shade.Transparency, Shade.Fill, PolySet.Contours(1).PointCount - 1, _
                 PolySet.Contours(1).Points, PolySet.Contours(1).Bounds, g)
         End If
 
