@@ -11,13 +11,13 @@ Partial Module ChartHelpers
             ' from 1; Item 75 picks Drafting(5). Values outside these ranges leave NewFill
             ' unchanged.
             Case 1 To 70
-                NewFill = CType(ReportSettings.ButtonLayoutCounts.Solid(Item).Clone, ChartStructures.FillStructure)
+                NewFill = CType(Tolerances.ButtonLayoutCounts.Row1(Item).Clone, ChartStructures.FillStructure)
                 ColorConversion.PushFill(NewFill)
             Case 71 To 90
-                NewFill = CType(ReportSettings.ButtonLayoutCounts.Drafting(Item - 70).Clone, ChartStructures.FillStructure)
+                NewFill = CType(Tolerances.ButtonLayoutCounts.Row2(Item - 70).Clone, ChartStructures.FillStructure)
                 ColorConversion.PushFill(NewFill)
             Case 91 To 110
-                NewFill = CType(ReportSettings.ButtonLayoutCounts.Styles(Item - 90).Clone, ChartStructures.FillStructure)
+                NewFill = CType(Tolerances.ButtonLayoutCounts.Row3(Item - 90).Clone, ChartStructures.FillStructure)
                 ColorConversion.PushFill(NewFill)
         End Select
         ' The preview is a square whose side is the button height less a DPI-scaled 14.
@@ -36,13 +36,13 @@ Partial Module ChartHelpers
             Case 0
             ' Gradient presets use 1 to 30, 31 to 50 and 51 to 70; Item 40 picks Drafting(10).
             Case 1 To 30
-                NewGradient = CType(ReportSettings.GradientSet.Solid(Item).Clone, ChartStructures.GradientStructure)
+                NewGradient = CType(Tolerances.GradientSet.Row1(Item).Clone, ChartStructures.GradientStructure)
                 ColorConversion.InsertGradient(NewGradient)
             Case 31 To 50
-                NewGradient = CType(ReportSettings.GradientSet.Drafting(Item - 30).Clone, ChartStructures.GradientStructure)
+                NewGradient = CType(Tolerances.GradientSet.Row2(Item - 30).Clone, ChartStructures.GradientStructure)
                 ColorConversion.InsertGradient(NewGradient)
             Case 51 To 70
-                NewGradient = CType(ReportSettings.GradientSet.Styles(Item - 50).Clone, ChartStructures.GradientStructure)
+                NewGradient = CType(Tolerances.GradientSet.Row3(Item - 50).Clone, ChartStructures.GradientStructure)
                 ColorConversion.InsertGradient(NewGradient)
         End Select
         Size = frmButton.Height - DpiScaler.ScaleHeight(14)
@@ -270,13 +270,13 @@ Partial Module ChartHelpers
             Case 1 To 120
                 ' The preset goes into slot NewLineGroups.Grp; items 1 to 120 read Solid, 121 to
                 ' 140 Drafting and 141 to 160 Styles.
-                NewLineGroups.Group(NewLineGroups.Grp) = CType(ReportSettings.ChartOptions.Solid(Item).Clone, ChartStructures.LineStructure)
+                NewLineGroups.Group(NewLineGroups.Grp) = CType(Tolerances.ChartOptions.Row1(Item).Clone, ChartStructures.LineStructure)
                 ColorConversion.InsertLineGroup(NewLineGroups)
             Case 121 To 140
-                NewLineGroups.Group(NewLineGroups.Grp) = CType(ReportSettings.ChartOptions.Drafting(Item - 120).Clone, ChartStructures.LineStructure)
+                NewLineGroups.Group(NewLineGroups.Grp) = CType(Tolerances.ChartOptions.Row2(Item - 120).Clone, ChartStructures.LineStructure)
                 ColorConversion.InsertLineGroup(NewLineGroups)
             Case 141 To 160
-                NewLineGroups.Group(NewLineGroups.Grp) = CType(ReportSettings.ChartOptions.Styles(Item - 140).Clone, ChartStructures.LineStructure)
+                NewLineGroups.Group(NewLineGroups.Grp) = CType(Tolerances.ChartOptions.Row3(Item - 140).Clone, ChartStructures.LineStructure)
                 ColorConversion.InsertLineGroup(NewLineGroups)
         End Select
         Try
@@ -326,13 +326,13 @@ Partial Module ChartHelpers
                 LoadModeButtons(0, frmButton)
             Case 0
             Case 1 To 120
-                NewLineGroups.Group(NewLineGroups.Grp) = CType(ReportSettings.ChartOptions.Solid(Item).Clone, ChartStructures.LineStructure)
+                NewLineGroups.Group(NewLineGroups.Grp) = CType(Tolerances.ChartOptions.Row1(Item).Clone, ChartStructures.LineStructure)
                 ColorConversion.InsertLineGroup(NewLineGroups)
             Case 121 To 140
-                NewLineGroups.Group(NewLineGroups.Grp) = CType(ReportSettings.ChartOptions.Drafting(Item - 120).Clone, ChartStructures.LineStructure)
+                NewLineGroups.Group(NewLineGroups.Grp) = CType(Tolerances.ChartOptions.Row2(Item - 120).Clone, ChartStructures.LineStructure)
                 ColorConversion.InsertLineGroup(NewLineGroups)
             Case 141 To 160
-                NewLineGroups.Group(NewLineGroups.Grp) = CType(ReportSettings.ChartOptions.Styles(Item - 140).Clone, ChartStructures.LineStructure)
+                NewLineGroups.Group(NewLineGroups.Grp) = CType(Tolerances.ChartOptions.Row3(Item - 140).Clone, ChartStructures.LineStructure)
                 ColorConversion.InsertLineGroup(NewLineGroups)
         End Select
         Try
@@ -379,7 +379,7 @@ Partial Module ChartHelpers
             ' Grid presets cover only 1 to 130, all from Solid, and unlike the other line pickers
             ' no InsertLineGroup call follows.
             Case 1 To 130
-                NewLineGroups.Group(NewLineGroups.Grp) = CType(ReportSettings.GridOptions.Solid(Item).Clone, ChartStructures.LineStructure)
+                NewLineGroups.Group(NewLineGroups.Grp) = CType(Tolerances.GridOptions.Row1(Item).Clone, ChartStructures.LineStructure)
         End Select
         Try
             Grp = 1

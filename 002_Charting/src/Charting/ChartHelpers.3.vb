@@ -93,7 +93,7 @@ Partial Module ChartHelpers
         With p1
             .DDWT.ButtonHeightInc = 1
             .DDWT.ButtonWidthInc = 1
-            .DDWT.ButtonCount = Tolerances.SymbolValues.SymbolCount
+            .DDWT.ButtonCount = Tolerances.SymbolValues.KeyCount
             .DDWT.ColumnCount = 9
             .DDWT.ButtonHeight = 26
             .DDWT.ButtonWidth = 26
@@ -116,8 +116,8 @@ Partial Module ChartHelpers
         temp.PcntSize = 100
 
         With p1
-            For i = 1 To Tolerances.SymbolValues.SymbolCount
-                temp.Shape.Value = Tolerances.SymbolValues.Symbol(i)
+            For i = 1 To Tolerances.SymbolValues.KeyCount
+                temp.Shape.Value = Tolerances.SymbolValues.KeyCodes(i)
                 ScaleConverter.DrawButtonImage(2, temp, .DDWT.B(i).Image)
             Next i
         End With
@@ -131,7 +131,7 @@ Partial Module ChartHelpers
         With p1
             .DDWT.ButtonHeightInc = 1
             .DDWT.ButtonWidthInc = 1
-            .DDWT.ButtonCount = Tolerances.SymbolTable2.SymbolCount
+            .DDWT.ButtonCount = Tolerances.SymbolTable2.KeyCount
             ' A single column of wide buttons leaves room for each button's text beside its image.
             .DDWT.ColumnCount = 1
             .DDWT.ButtonHeight = 50
@@ -152,19 +152,19 @@ Partial Module ChartHelpers
 
         With p1
             .DDWT.B(1).Text = "Name"
-            temp.Shape.Value = Tolerances.SymbolTable2.Symbol(1)
+            temp.Shape.Value = Tolerances.SymbolTable2.KeyCodes(1)
             ScaleConverter.DrawButtonImage(2, temp, .DDWT.B(1).Image)
 
             .DDWT.B(2).Text = "Name2"
-            temp.Shape.Value = Tolerances.SymbolTable2.Symbol(2)
+            temp.Shape.Value = Tolerances.SymbolTable2.KeyCodes(2)
             ScaleConverter.DrawButtonImage(2, temp, .DDWT.B(2).Image)
 
             .DDWT.B(3).Text = "Name3"
-            temp.Shape.Value = Tolerances.SymbolTable2.Symbol(3)
+            temp.Shape.Value = Tolerances.SymbolTable2.KeyCodes(3)
             ScaleConverter.DrawButtonImage(2, temp, .DDWT.B(3).Image)
 
             .DDWT.B(4).Text = "Name4"
-            temp.Shape.Value = Tolerances.SymbolTable2.Symbol(4)
+            temp.Shape.Value = Tolerances.SymbolTable2.KeyCodes(4)
             ScaleConverter.DrawButtonImage(2, temp, .DDWT.B(4).Image)
         End With
     End Sub

@@ -298,7 +298,7 @@ Partial Module ChartHelpers
                 Exit Sub
         End Select
 
-        pt = Tolerances.SymbolTable.D
+        pt = ReportSettings.SymbolTable.D
 
         ' FontShift applies only to table row 6 (NumColors 1, NumColumns 10). Every other row uses
         ' the codes as stored.
@@ -318,7 +318,7 @@ Partial Module ChartHelpers
             ' Codes are kept within 0 to 98303 after the shift.
             If G.Shape.Value > 98303 Then G.Shape.Value = 98303
             If G.Shape.Value < 0 Then G.Shape.Value = 0
-            G.Fill = CType(Tolerances.ButtonLayoutCounts.Fills(22).Clone, ChartStructures.FillStructure)
+            G.Fill = CType(Tolerances.ButtonLayoutCounts.Row1(22).Clone, ChartStructures.FillStructure)
 
             G.BorderColor = Color.Black
             AxisRangeCalculator.AddSymbolToButton(2, G, V(i).Image)
@@ -564,7 +564,7 @@ Partial Module ChartHelpers
 
 
         ' color button with default (top right) color
-        Dim F As ChartStructures.FillStructure = CType(Tolerances.ButtonLayoutCounts.Fills(1).Clone, ChartStructures.FillStructure)
+        Dim F As ChartStructures.FillStructure = CType(Tolerances.ButtonLayoutCounts.Row1(1).Clone, ChartStructures.FillStructure)
         Dim A As Bitmap, D0 As Integer, D1 As Integer
         Dim BB As Brush, G As Graphics
 
@@ -635,7 +635,7 @@ Partial Module ChartHelpers
     ''' </summary>
     Public Sub RenderColorSwatchFromColor(ByVal i As Integer, ByRef V As Button, ByRef RetColor As Color)
         ' color button with default (top right) color
-        Dim F As ChartStructures.FillStructure = CType(Tolerances.ButtonLayoutCounts.Fills(1).Clone, ChartStructures.FillStructure)
+        Dim F As ChartStructures.FillStructure = CType(Tolerances.ButtonLayoutCounts.Row1(1).Clone, ChartStructures.FillStructure)
         Dim A As Bitmap, D0 As Integer, D1 As Integer
         Dim BB As Brush, G As Graphics
 

@@ -100,24 +100,24 @@ Partial Module ChartHelpers
                 .DDWT.CustomButtonHeight = 36
                 .DDWT.CustomButtonImageAlign = ContentAlignment.MiddleLeft
                 .DDWT.CustomButtonPadding.All = 0
-                For index1 = 1 To Tolerances.ButtonLayoutCounts.GroupOneCount
+                For index1 = 1 To Tolerances.ButtonLayoutCounts.Row1Count
                     RenderFillPreview(1, imageWidth, imageHeight, Color.LightGray, _
-                        Tolerances.ButtonLayoutCounts.GroupOneFills(index1), .DDWT.B(index1).Image)
+                        Tolerances.ButtonLayoutCounts.Row1(index1), .DDWT.B(index1).Image)
                 Next
             End With
         End If
 
         If IsInRange(mode, 0, 2) Then
-            For index2 = 1 To Tolerances.ButtonLayoutCounts.GroupTwoCount
+            For index2 = 1 To Tolerances.ButtonLayoutCounts.Row2Count
                 RenderFillPreview(1, imageWidth, imageHeight, Color.LightGray, _
-                    Tolerances.ButtonLayoutCounts.GroupTwoFills(index2), button.DDWT.B(Tolerances.ButtonLayoutCounts.GroupOneCount + index2).Image)
+                    Tolerances.ButtonLayoutCounts.Row2(index2), button.DDWT.B(Tolerances.ButtonLayoutCounts.Row1Count + index2).Image)
             Next
         End If
 
         If IsInRange(mode, 0, 1) Then
-            For index3 = 1 To Tolerances.ButtonLayoutCounts.GroupThreeCount
+            For index3 = 1 To Tolerances.ButtonLayoutCounts.Row3Count
                 RenderFillPreview(1, imageWidth, imageHeight, Color.LightGray, _
-                    Tolerances.ButtonLayoutCounts.GroupThreeFills(index3), button.DDWT.B(Tolerances.ButtonLayoutCounts.GroupOneCount + Tolerances.ButtonLayoutCounts.GroupTwoCount + index3).Image)
+                    Tolerances.ButtonLayoutCounts.Row3(index3), button.DDWT.B(Tolerances.ButtonLayoutCounts.Row1Count + Tolerances.ButtonLayoutCounts.Row2Count + index3).Image)
             Next
         End If
 

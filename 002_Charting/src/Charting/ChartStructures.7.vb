@@ -245,5 +245,12 @@ Partial Module Tolerances
     Public FillLists As ChartStructures.FillStyleList
     Public GroupChangeLines As ChartStructures.LineStructure2
     Public GroupMarkers As ChartStructures.LineStructure2
+    ''' <summary>The format drop-downs' choices: lines (ChartOptions, grid lines GridOptions), gradients, fills and symbols.</summary>
+    Public ChartOptions As New PaletteType(Of ChartStructures.LineStructure)
+    Public GridOptions As New PaletteType(Of ChartStructures.LineStructure)
+    Public GradientSet As New PaletteType(Of ChartStructures.GradientStructure)
+    Public ButtonLayoutCounts As New PaletteType(Of ChartStructures.FillStructure)
+    Public LayoutConstants As New PaletteType(Of ChartStructures.SymbolStructure)
+    Public ButtonTable As New PaletteType(Of ChartStructures.SymbolStructure)
 End Module
 End Namespace

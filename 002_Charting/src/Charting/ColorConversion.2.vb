@@ -46,102 +46,102 @@ Partial Module ColorConversion
         lngColors(29) = Color.FromArgb(&HFF56008C)
         lngColors(30) = Color.FromArgb(&HFF8C0077)
         ' If intNumAllLines drops below 120, the fixed indices 91 to 120 below go out of range.
-        Tolerances.ChartOptions.intNumAllLines = 120
-        Tolerances.ChartOptions.intNumHorzLines = 20
-        Tolerances.ChartOptions.intNumVertLines = 20
+        Tolerances.ChartOptions.Row1Count = 120
+        Tolerances.ChartOptions.Row2Count = 20
+        Tolerances.ChartOptions.Row3Count = 20
         ' ReDim to the count gives bounds 0 to count. Slot 0 is left unconfigured, and line
         ' numbering starts at 1.
-        ReDim Tolerances.ChartOptions.objAllGridLines(Tolerances.ChartOptions.intNumAllLines)
-        ReDim Tolerances.ChartOptions.objHorzGridLines(Tolerances.ChartOptions.intNumHorzLines)
-        ReDim Tolerances.ChartOptions.objVertGridLines(Tolerances.ChartOptions.intNumVertLines)
+        ReDim Tolerances.ChartOptions.Row1(Tolerances.ChartOptions.Row1Count)
+        ReDim Tolerances.ChartOptions.Row2(Tolerances.ChartOptions.Row2Count)
+        ReDim Tolerances.ChartOptions.Row3(Tolerances.ChartOptions.Row3Count)
         ProcessTableThree()
         ' The counter carries across the three loops. Slots 1-30 use fourth argument 1, 31-60 use
         ' 2 and 61-90 use 3, each with the full palette.
         lngLineCounter = 0
         For lngColorCounter = 1 To 30
             lngLineCounter = lngLineCounter + 1
-            Tolerances.ChartOptions.objAllGridLines(lngLineCounter).ConfigureArrows(0, 0, 1, 1, lngColors(lngColorCounter))
+            Tolerances.ChartOptions.Row1(lngLineCounter).ConfigureArrows(0, 0, 1, 1, lngColors(lngColorCounter))
         Next
         For lngColorCounter = 1 To 30
             lngLineCounter = lngLineCounter + 1
-            Tolerances.ChartOptions.objAllGridLines(lngLineCounter).ConfigureArrows(0, 0, 1, 2, lngColors(lngColorCounter))
+            Tolerances.ChartOptions.Row1(lngLineCounter).ConfigureArrows(0, 0, 1, 2, lngColors(lngColorCounter))
         Next
         For lngColorCounter = 1 To 30
             lngLineCounter = lngLineCounter + 1
-            Tolerances.ChartOptions.objAllGridLines(lngLineCounter).ConfigureArrows(0, 0, 1, 3, lngColors(lngColorCounter))
+            Tolerances.ChartOptions.Row1(lngLineCounter).ConfigureArrows(0, 0, 1, 3, lngColors(lngColorCounter))
         Next
         ' These start right after the 90 loop-filled slots. The same ten black styles repeat for
         ' each fourth-argument value 1, 2 and 3.
-        Tolerances.ChartOptions.objAllGridLines(91).ConfigureArrows(0, 0, 11, 1, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(92).ConfigureArrows(0, 0, 21, 1, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(93).ConfigureArrows(0, 0, 4, 1, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(94).ConfigureArrows(0, 0, 7, 1, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(95).ConfigureArrows(0, 0, 17, 1, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(96).ConfigureArrows(0, 0, 9, 1, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(97).ConfigureArrows(17, 0, 1, 1, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(98).ConfigureArrows(0, 17, 1, 1, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(99).ConfigureArrows(17, 17, 1, 1, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(100).ConfigureArrows(37, 37, 11, 1, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(101).ConfigureArrows(0, 0, 11, 2, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(102).ConfigureArrows(0, 0, 21, 2, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(103).ConfigureArrows(0, 0, 4, 2, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(104).ConfigureArrows(0, 0, 7, 2, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(105).ConfigureArrows(0, 0, 17, 2, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(106).ConfigureArrows(0, 0, 9, 2, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(107).ConfigureArrows(17, 0, 1, 2, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(108).ConfigureArrows(0, 17, 1, 2, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(109).ConfigureArrows(17, 17, 1, 2, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(110).ConfigureArrows(37, 37, 11, 2, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(111).ConfigureArrows(0, 0, 11, 3, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(112).ConfigureArrows(0, 0, 21, 3, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(113).ConfigureArrows(0, 0, 4, 3, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(114).ConfigureArrows(0, 0, 7, 3, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(115).ConfigureArrows(0, 0, 17, 3, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(116).ConfigureArrows(0, 0, 9, 3, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(117).ConfigureArrows(17, 0, 1, 3, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(118).ConfigureArrows(0, 17, 1, 3, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(119).ConfigureArrows(17, 17, 1, 3, Color.Black)
-        Tolerances.ChartOptions.objAllGridLines(120).ConfigureArrows(37, 37, 11, 3, Color.Black)
-        Tolerances.GridOptions.intNumAllLines = 130
+        Tolerances.ChartOptions.Row1(91).ConfigureArrows(0, 0, 11, 1, Color.Black)
+        Tolerances.ChartOptions.Row1(92).ConfigureArrows(0, 0, 21, 1, Color.Black)
+        Tolerances.ChartOptions.Row1(93).ConfigureArrows(0, 0, 4, 1, Color.Black)
+        Tolerances.ChartOptions.Row1(94).ConfigureArrows(0, 0, 7, 1, Color.Black)
+        Tolerances.ChartOptions.Row1(95).ConfigureArrows(0, 0, 17, 1, Color.Black)
+        Tolerances.ChartOptions.Row1(96).ConfigureArrows(0, 0, 9, 1, Color.Black)
+        Tolerances.ChartOptions.Row1(97).ConfigureArrows(17, 0, 1, 1, Color.Black)
+        Tolerances.ChartOptions.Row1(98).ConfigureArrows(0, 17, 1, 1, Color.Black)
+        Tolerances.ChartOptions.Row1(99).ConfigureArrows(17, 17, 1, 1, Color.Black)
+        Tolerances.ChartOptions.Row1(100).ConfigureArrows(37, 37, 11, 1, Color.Black)
+        Tolerances.ChartOptions.Row1(101).ConfigureArrows(0, 0, 11, 2, Color.Black)
+        Tolerances.ChartOptions.Row1(102).ConfigureArrows(0, 0, 21, 2, Color.Black)
+        Tolerances.ChartOptions.Row1(103).ConfigureArrows(0, 0, 4, 2, Color.Black)
+        Tolerances.ChartOptions.Row1(104).ConfigureArrows(0, 0, 7, 2, Color.Black)
+        Tolerances.ChartOptions.Row1(105).ConfigureArrows(0, 0, 17, 2, Color.Black)
+        Tolerances.ChartOptions.Row1(106).ConfigureArrows(0, 0, 9, 2, Color.Black)
+        Tolerances.ChartOptions.Row1(107).ConfigureArrows(17, 0, 1, 2, Color.Black)
+        Tolerances.ChartOptions.Row1(108).ConfigureArrows(0, 17, 1, 2, Color.Black)
+        Tolerances.ChartOptions.Row1(109).ConfigureArrows(17, 17, 1, 2, Color.Black)
+        Tolerances.ChartOptions.Row1(110).ConfigureArrows(37, 37, 11, 2, Color.Black)
+        Tolerances.ChartOptions.Row1(111).ConfigureArrows(0, 0, 11, 3, Color.Black)
+        Tolerances.ChartOptions.Row1(112).ConfigureArrows(0, 0, 21, 3, Color.Black)
+        Tolerances.ChartOptions.Row1(113).ConfigureArrows(0, 0, 4, 3, Color.Black)
+        Tolerances.ChartOptions.Row1(114).ConfigureArrows(0, 0, 7, 3, Color.Black)
+        Tolerances.ChartOptions.Row1(115).ConfigureArrows(0, 0, 17, 3, Color.Black)
+        Tolerances.ChartOptions.Row1(116).ConfigureArrows(0, 0, 9, 3, Color.Black)
+        Tolerances.ChartOptions.Row1(117).ConfigureArrows(17, 0, 1, 3, Color.Black)
+        Tolerances.ChartOptions.Row1(118).ConfigureArrows(0, 17, 1, 3, Color.Black)
+        Tolerances.ChartOptions.Row1(119).ConfigureArrows(17, 17, 1, 3, Color.Black)
+        Tolerances.ChartOptions.Row1(120).ConfigureArrows(37, 37, 11, 3, Color.Black)
+        Tolerances.GridOptions.Row1Count = 130
         ' A count of zero still ReDims to bound 0, which gives a one-element array rather than an
         ' empty one.
-        Tolerances.GridOptions.intNumHorzLines = 0
-        Tolerances.GridOptions.intNumVertLines = 0
-        ReDim Tolerances.GridOptions.objAllGridLines(Tolerances.GridOptions.intNumAllLines)
-        ReDim Tolerances.GridOptions.objHorzGridLines(Tolerances.GridOptions.intNumHorzLines)
-        ReDim Tolerances.GridOptions.objVertGridLines(Tolerances.GridOptions.intNumVertLines)
+        Tolerances.GridOptions.Row2Count = 0
+        Tolerances.GridOptions.Row3Count = 0
+        ReDim Tolerances.GridOptions.Row1(Tolerances.GridOptions.Row1Count)
+        ReDim Tolerances.GridOptions.Row2(Tolerances.GridOptions.Row2Count)
+        ReDim Tolerances.GridOptions.Row3(Tolerances.GridOptions.Row3Count)
         ' Numbering restarts for the grid table, so the same 90 palette styles as the chart table
         ' fill slots 1-90.
         lngLineCounter = 0
         For lngColorCounter = 1 To 30
             lngLineCounter = lngLineCounter + 1
-            Tolerances.GridOptions.objAllGridLines(lngLineCounter).ConfigureArrows(0, 0, 1, 1, lngColors(lngColorCounter))
+            Tolerances.GridOptions.Row1(lngLineCounter).ConfigureArrows(0, 0, 1, 1, lngColors(lngColorCounter))
         Next
         For lngColorCounter = 1 To 30
             lngLineCounter = lngLineCounter + 1
-            Tolerances.GridOptions.objAllGridLines(lngLineCounter).ConfigureArrows(0, 0, 1, 2, lngColors(lngColorCounter))
+            Tolerances.GridOptions.Row1(lngLineCounter).ConfigureArrows(0, 0, 1, 2, lngColors(lngColorCounter))
         Next
         For lngColorCounter = 1 To 30
             lngLineCounter = lngLineCounter + 1
-            Tolerances.GridOptions.objAllGridLines(lngLineCounter).ConfigureArrows(0, 0, 1, 3, lngColors(lngColorCounter))
+            Tolerances.GridOptions.Row1(lngLineCounter).ConfigureArrows(0, 0, 1, 3, lngColors(lngColorCounter))
         Next
         ' Adding 10 picks palette entries 11-20, the middle row. Four blocks of ten fill 91-100,
         ' 101-110, 111-120 and 121-130, ending exactly at intNumAllLines.
         For lngColorCounter = 1 To 10
             lngLineCounter = lngLineCounter + 1
-            Tolerances.GridOptions.objAllGridLines(lngLineCounter).ConfigureArrows(0, 0, 11, 1, lngColors(lngColorCounter + 10))
+            Tolerances.GridOptions.Row1(lngLineCounter).ConfigureArrows(0, 0, 11, 1, lngColors(lngColorCounter + 10))
         Next
         For lngColorCounter = 1 To 10
             lngLineCounter = lngLineCounter + 1
-            Tolerances.GridOptions.objAllGridLines(lngLineCounter).ConfigureArrows(0, 0, 12, 1, lngColors(lngColorCounter + 10))
+            Tolerances.GridOptions.Row1(lngLineCounter).ConfigureArrows(0, 0, 12, 1, lngColors(lngColorCounter + 10))
         Next
         For lngColorCounter = 1 To 10
             lngLineCounter = lngLineCounter + 1
-            Tolerances.GridOptions.objAllGridLines(lngLineCounter).ConfigureArrows(0, 0, 4, 1, lngColors(lngColorCounter + 10))
+            Tolerances.GridOptions.Row1(lngLineCounter).ConfigureArrows(0, 0, 4, 1, lngColors(lngColorCounter + 10))
         Next
         For lngColorCounter = 1 To 10
             lngLineCounter = lngLineCounter + 1
-            Tolerances.GridOptions.objAllGridLines(lngLineCounter).ConfigureArrows(0, 0, 9, 1, lngColors(lngColorCounter + 10))
+            Tolerances.GridOptions.Row1(lngLineCounter).ConfigureArrows(0, 0, 9, 1, lngColors(lngColorCounter + 10))
         Next
     End Sub
 End Module

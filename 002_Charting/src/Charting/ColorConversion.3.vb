@@ -107,34 +107,34 @@ Partial Module ColorConversion
         Dim s As String
         Dim t As String
         With Tolerances.LayoutConstants
-            .SymbolCount = 70
-            .MacroCount = 20
-            .FunctionCount = 20
-            ReDim .Symbols(.SymbolCount)
-            ReDim .Macros(.MacroCount)
-            ReDim .Functions(.FunctionCount)
+            .Row1Count = 70
+            .Row2Count = 20
+            .Row3Count = 20
+            ReDim .Row1(.Row1Count)
+            ReDim .Row2(.Row2Count)
+            ReDim .Row3(.Row3Count)
             InitializeColorTable()
             ' Both loops pass the shared string first and the numbered name second; for i = 3 the
             ' name ends in "3".
-            For i = 1 To .MacroCount
+            For i = 1 To .Row2Count
                 s = ResourceStrings.GetString(532617)
                 t = ResourceStrings.GetString(262569) & Trim$(CStr(i))
-                ReadSymbolDefinition(s, t, .Macros(i))
+                ReadSymbolDefinition(s, t, .Row2(i))
             Next
-            For i = 1 To .FunctionCount
+            For i = 1 To .Row3Count
                 t = ResourceStrings.GetString(532617)
                 s = ResourceStrings.GetString(532636) & Trim$(CStr(i))
-                ReadSymbolDefinition(t, s, .Functions(i))
+                ReadSymbolDefinition(t, s, .Row3(i))
             Next i
         End With
         With Tolerances.ButtonTable
-            .SymbolCount = 120
+            .Row1Count = 120
             ' ReDim with a count of 0 still leaves a one-element array, not an empty one.
-            .MacroCount = 0
-            .FunctionCount = 0
-            ReDim .Symbols(.SymbolCount)
-            ReDim .Macros(.MacroCount)
-            ReDim .Functions(.FunctionCount)
+            .Row2Count = 0
+            .Row3Count = 0
+            ReDim .Row1(.Row1Count)
+            ReDim .Row2(.Row2Count)
+            ReDim .Row3(.Row3Count)
             ApplySymbolShapes()
         End With
     End Sub

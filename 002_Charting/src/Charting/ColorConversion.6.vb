@@ -278,23 +278,23 @@ Partial Module ColorConversion
     Public Sub PushRecentColorIndex(ByRef colorValue As Integer)
         Dim foundIndex As Integer = 0
         Dim index As Integer
-        For index = 1 To Tolerances.ColorPalettes.Count
-            If (Tolerances.ColorPalettes.Items(index) = colorValue) Then
+        For index = 1 To Tolerances.ColorPalettes.Row1Count
+            If (Tolerances.ColorPalettes.Row1(index) = colorValue) Then
                 foundIndex = index
                 Exit For
             End If
         Next
         Dim position As Integer
         If (foundIndex = 0) Then
-            For position = Tolerances.ColorPalettes.Count To 2 Step -1
-                Tolerances.ColorPalettes.Items(position) = Tolerances.ColorPalettes.Items((position - 1))
+            For position = Tolerances.ColorPalettes.Row1Count To 2 Step -1
+                Tolerances.ColorPalettes.Row1(position) = Tolerances.ColorPalettes.Row1((position - 1))
             Next
-            Tolerances.ColorPalettes.Items(1) = colorValue
+            Tolerances.ColorPalettes.Row1(1) = colorValue
         ElseIf (foundIndex <> 1) Then
             For position = foundIndex To 2 Step -1
-                Tolerances.ColorPalettes.Items(position) = Tolerances.ColorPalettes.Items((position - 1))
+                Tolerances.ColorPalettes.Row1(position) = Tolerances.ColorPalettes.Row1((position - 1))
             Next
-            Tolerances.ColorPalettes.Items(1) = colorValue
+            Tolerances.ColorPalettes.Row1(1) = colorValue
         End If
     End Sub
 
@@ -306,22 +306,22 @@ Partial Module ColorConversion
         Dim argb As Integer = color.ToArgb
         Dim foundIndex As Integer = 0
         Dim index As Integer
-        For index = 1 To Tolerances.ColorPalettes.Count
-            If (Tolerances.ColorPalettes.Items(index) = argb) Then
+        For index = 1 To Tolerances.ColorPalettes.Row1Count
+            If (Tolerances.ColorPalettes.Row1(index) = argb) Then
                 foundIndex = index
                 Exit For
             End If
         Next
         If (foundIndex = 0) Then
-            For index = Tolerances.ColorPalettes.Count To 2 Step -1
-                Tolerances.ColorPalettes.Items(index) = Tolerances.ColorPalettes.Items((index - 1))
+            For index = Tolerances.ColorPalettes.Row1Count To 2 Step -1
+                Tolerances.ColorPalettes.Row1(index) = Tolerances.ColorPalettes.Row1((index - 1))
             Next
-            Tolerances.ColorPalettes.Items(1) = argb
+            Tolerances.ColorPalettes.Row1(1) = argb
         ElseIf (foundIndex <> 1) Then
             For index = foundIndex To 2 Step -1
-                Tolerances.ColorPalettes.Items(index) = Tolerances.ColorPalettes.Items((index - 1))
+                Tolerances.ColorPalettes.Row1(index) = Tolerances.ColorPalettes.Row1((index - 1))
             Next
-            Tolerances.ColorPalettes.Items(1) = argb
+            Tolerances.ColorPalettes.Row1(1) = argb
         End If
     End Sub
 
@@ -331,24 +331,24 @@ Partial Module ColorConversion
         ' Symbols are matched by their serialized text, not by reference.
         Dim key As String = symbol.SerializeToString
         Dim entryKey As String
-        For index = 1 To Tolerances.LayoutConstants.Count
-            entryKey = Tolerances.LayoutConstants.Items(index).SerializeToString
+        For index = 1 To Tolerances.LayoutConstants.Row1Count
+            entryKey = Tolerances.LayoutConstants.Row1(index).SerializeToString
             If (entryKey = key) Then
                 foundIndex = index
                 Exit For
             End If
         Next
         If (foundIndex = 0) Then
-            For index = Tolerances.LayoutConstants.Count To 2 Step -1
+            For index = Tolerances.LayoutConstants.Row1Count To 2 Step -1
                 ' Entries are stored as Clone results rather than the caller's instance.
-                Tolerances.LayoutConstants.Items(index) = CType(Tolerances.LayoutConstants.Items((index - 1)).Clone, ChartStructures.SymbolStructure)
+                Tolerances.LayoutConstants.Row1(index) = CType(Tolerances.LayoutConstants.Row1((index - 1)).Clone, ChartStructures.SymbolStructure)
             Next
-            Tolerances.LayoutConstants.Items(1) = CType(symbol.Clone, ChartStructures.SymbolStructure)
+            Tolerances.LayoutConstants.Row1(1) = CType(symbol.Clone, ChartStructures.SymbolStructure)
         ElseIf (foundIndex <> 1) Then
             For index = foundIndex To 2 Step -1
-                Tolerances.LayoutConstants.Items(index) = CType(Tolerances.LayoutConstants.Items((index - 1)).Clone, ChartStructures.SymbolStructure)
+                Tolerances.LayoutConstants.Row1(index) = CType(Tolerances.LayoutConstants.Row1((index - 1)).Clone, ChartStructures.SymbolStructure)
             Next
-            Tolerances.LayoutConstants.Items(1) = CType(symbol.Clone, ChartStructures.SymbolStructure)
+            Tolerances.LayoutConstants.Row1(1) = CType(symbol.Clone, ChartStructures.SymbolStructure)
         End If
         ' The list is written out after every push, even when the symbol was already first.
         WriteLineNames(1)
@@ -362,15 +362,15 @@ Partial Module ColorConversion
         ' A linear gradient matches the first gradient entry whatever its settings, so a new
         ' gradient takes that entry's place instead of adding another.
         If (fill.BrushType = ChartStructures.BrushTypeEnum.LinearGradientBrush) Then
-            For index = 1 To Tolerances.ButtonLayoutCounts.Count
-                If (Tolerances.ButtonLayoutCounts.Items(index).BrushType = ChartStructures.BrushTypeEnum.LinearGradientBrush) Then
+            For index = 1 To Tolerances.ButtonLayoutCounts.Row1Count
+                If (Tolerances.ButtonLayoutCounts.Row1(index).BrushType = ChartStructures.BrushTypeEnum.LinearGradientBrush) Then
                     foundIndex = index
                     Exit For
                 End If
             Next
         Else
-            For index = 1 To Tolerances.ButtonLayoutCounts.Count
-                entryKey = Tolerances.ButtonLayoutCounts.Items(index).Serialize
+            For index = 1 To Tolerances.ButtonLayoutCounts.Row1Count
+                entryKey = Tolerances.ButtonLayoutCounts.Row1(index).Serialize
                 If (entryKey = key) Then
                     foundIndex = index
                     Exit For
@@ -378,15 +378,15 @@ Partial Module ColorConversion
             Next
         End If
         If (foundIndex = 0) Then
-            For index = Tolerances.ButtonLayoutCounts.Count To 2 Step -1
-                Tolerances.ButtonLayoutCounts.Items(index) = CType(Tolerances.ButtonLayoutCounts.Items((index - 1)).Clone, ChartStructures.FillStructure)
+            For index = Tolerances.ButtonLayoutCounts.Row1Count To 2 Step -1
+                Tolerances.ButtonLayoutCounts.Row1(index) = CType(Tolerances.ButtonLayoutCounts.Row1((index - 1)).Clone, ChartStructures.FillStructure)
             Next
-            Tolerances.ButtonLayoutCounts.Items(1) = CType(fill.Clone, ChartStructures.FillStructure)
+            Tolerances.ButtonLayoutCounts.Row1(1) = CType(fill.Clone, ChartStructures.FillStructure)
         ElseIf (foundIndex <> 1) Then
             For index = foundIndex To 2 Step -1
-                Tolerances.ButtonLayoutCounts.Items(index) = CType(Tolerances.ButtonLayoutCounts.Items((index - 1)).Clone, ChartStructures.FillStructure)
+                Tolerances.ButtonLayoutCounts.Row1(index) = CType(Tolerances.ButtonLayoutCounts.Row1((index - 1)).Clone, ChartStructures.FillStructure)
             Next
-            Tolerances.ButtonLayoutCounts.Items(1) = CType(fill.Clone, ChartStructures.FillStructure)
+            Tolerances.ButtonLayoutCounts.Row1(1) = CType(fill.Clone, ChartStructures.FillStructure)
         End If
         WriteLineOptions(1)
     End Sub

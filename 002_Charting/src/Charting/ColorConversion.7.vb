@@ -18,8 +18,8 @@ Partial Module ColorConversion
         targetKey = lineGroups.Group(lineGroups.Grp).Serialize()
 
         '2002/09/18
-        For index = 1 To Tolerances.ChartOptions.PlotCount
-            currentKey = Tolerances.ChartOptions.Plots(index).Serialize()
+        For index = 1 To Tolerances.ChartOptions.Row2Count
+            currentKey = Tolerances.ChartOptions.Row2(index).Serialize()
             If currentKey = targetKey Then
                 foundIndex = index
                 Exit For
@@ -31,10 +31,10 @@ Partial Module ColorConversion
             ' Not found: every entry moves down one slot and the last one is dropped to make room
             ' at the top. Walking from the end downward copies each entry before it is
             ' overwritten.
-            For index = Tolerances.ChartOptions.PlotCount To 2 Step -1
-                Tolerances.ChartOptions.Plots(index) = Tolerances.ChartOptions.Plots(index - 1).Clone
+            For index = Tolerances.ChartOptions.Row2Count To 2 Step -1
+                Tolerances.ChartOptions.Row2(index) = Tolerances.ChartOptions.Row2(index - 1).Clone
             Next index
-            Tolerances.ChartOptions.Plots(1) = lineGroups.Group(lineGroups.Grp).Clone
+            Tolerances.ChartOptions.Row2(1) = lineGroups.Group(lineGroups.Grp).Clone
 
             '更新
         ElseIf foundIndex <> 1 Then
@@ -42,11 +42,11 @@ Partial Module ColorConversion
             ' so the list keeps its length and never holds a duplicate. When it is already first
             ' nothing moves, but the list is still written back.
             For index = foundIndex To 2 Step -1
-                Tolerances.ChartOptions.Plots(index) = Tolerances.ChartOptions.Plots(index - 1).Clone
+                Tolerances.ChartOptions.Row2(index) = Tolerances.ChartOptions.Row2(index - 1).Clone
             Next index
             ' A clone is stored so that later edits to the caller's structure do not change the
             ' saved list.
-            Tolerances.ChartOptions.Plots(1) = lineGroups.Group(lineGroups.Grp).Clone
+            Tolerances.ChartOptions.Row2(1) = lineGroups.Group(lineGroups.Grp).Clone
         End If
 
         '一覧表を保存
@@ -68,8 +68,8 @@ Partial Module ColorConversion
         targetKey = line.Serialize()
 
         '2002/09/18
-        For index = 1 To Tolerances.ChartOptions.PlotCount
-            currentKey = Tolerances.ChartOptions.Plots(index).Serialize()
+        For index = 1 To Tolerances.ChartOptions.Row2Count
+            currentKey = Tolerances.ChartOptions.Row2(index).Serialize()
             If currentKey = targetKey Then
                 foundIndex = index
                 Exit For
@@ -78,17 +78,17 @@ Partial Module ColorConversion
 
         '新規作成
         If foundIndex = 0 Then
-            For index = Tolerances.ChartOptions.PlotCount To 2 Step -1
-                Tolerances.ChartOptions.Plots(index) = Tolerances.ChartOptions.Plots(index - 1).Clone
+            For index = Tolerances.ChartOptions.Row2Count To 2 Step -1
+                Tolerances.ChartOptions.Row2(index) = Tolerances.ChartOptions.Row2(index - 1).Clone
             Next index
-            Tolerances.ChartOptions.Plots(1) = line.Clone
+            Tolerances.ChartOptions.Row2(1) = line.Clone
 
             '更新
         ElseIf foundIndex <> 1 Then
             For index = foundIndex To 2 Step -1
-                Tolerances.ChartOptions.Plots(index) = Tolerances.ChartOptions.Plots(index - 1).Clone
+                Tolerances.ChartOptions.Row2(index) = Tolerances.ChartOptions.Row2(index - 1).Clone
             Next index
-            Tolerances.ChartOptions.Plots(1) = line.Clone
+            Tolerances.ChartOptions.Row2(1) = line.Clone
         End If
 
         '一覧表を保存
@@ -104,10 +104,10 @@ Partial Module ColorConversion
 
         foundIndex = 0
 
-        For index = 1 To Tolerances.GradientSet.PlotCount        'IndexはPlotIndex
+        For index = 1 To Tolerances.GradientSet.Row2Count        'IndexはPlotIndex
             ' Gradients are matched with GradientsEqual2 rather than by serialized text; the
             ' move-to-top then works as it does for lines.
-            If ChartHelpers.GradientsEqual2(Tolerances.GradientSet.Plots(index), gradient) = True Then
+            If ChartHelpers.GradientsEqual2(Tolerances.GradientSet.Row2(index), gradient) = True Then
                 foundIndex = index
                 Exit For
             End If
@@ -115,17 +115,17 @@ Partial Module ColorConversion
 
         '新規作成
         If foundIndex = 0 Then
-            For index = Tolerances.GradientSet.PlotCount To 2 Step -1      'IndexはPlotIndex 
-                Tolerances.GradientSet.Plots(index) = Tolerances.GradientSet.Plots(index - 1).Clone
+            For index = Tolerances.GradientSet.Row2Count To 2 Step -1      'IndexはPlotIndex 
+                Tolerances.GradientSet.Row2(index) = Tolerances.GradientSet.Row2(index - 1).Clone
             Next index
-            Tolerances.GradientSet.Plots(1) = gradient.Clone
+            Tolerances.GradientSet.Row2(1) = gradient.Clone
 
             '更新
         ElseIf foundIndex <> 1 Then
             For index = foundIndex To 2 Step -1
-                Tolerances.GradientSet.Plots(index) = Tolerances.GradientSet.Plots(index - 1).Clone
+                Tolerances.GradientSet.Row2(index) = Tolerances.GradientSet.Row2(index - 1).Clone
             Next index
-            Tolerances.GradientSet.Plots(1) = gradient.Clone
+            Tolerances.GradientSet.Row2(1) = gradient.Clone
         End If
 
         '一覧表を保存
@@ -146,22 +146,22 @@ Partial Module ColorConversion
             ' nothing.
             Case 1
 
-                For plotNo = 1 To Tolerances.GradientSet.PlotCount
+                For plotNo = 1 To Tolerances.GradientSet.Row2Count
                     category = ResourceStrings.GetString(532957)
                     ' Trim turns the number into text, so plot 3 is stored under the prefix
                     ' followed by "3".
                     keyName = ResourceStrings.GetString(262569) & Trim(plotNo)
-                    SaveGradientEntry(category, keyName, Tolerances.GradientSet.Plots(plotNo))
+                    SaveGradientEntry(category, keyName, Tolerances.GradientSet.Row2(plotNo))
                 Next plotNo
 
             Case 2
 
-                For stepNo = 1 To Tolerances.GradientSet.StepCount
+                For stepNo = 1 To Tolerances.GradientSet.Row3Count
                     ' The variable names are swapped here, but the section string is still passed
                     ' first and the numbered key second, as in case 1.
                     keyName = ResourceStrings.GetString(532957)
                     category = ResourceStrings.GetString(532636) & Trim(stepNo)
-                    SaveGradientEntry(keyName, category, Tolerances.GradientSet.Steps(stepNo))
+                    SaveGradientEntry(keyName, category, Tolerances.GradientSet.Row3(stepNo))
                 Next stepNo
 
         End Select
@@ -206,18 +206,18 @@ Partial Module ColorConversion
         Select Case tableKind
             Case 1
 
-                For plotNo = 1 To Tolerances.LayoutConstants.PlotCount
+                For plotNo = 1 To Tolerances.LayoutConstants.Row2Count
                     plotKey = ResourceStrings.GetString(262569) & Trim(plotNo)
                     category = ResourceStrings.GetString(532617)
-                    SaveLineNameEntry(category, plotKey, Tolerances.LayoutConstants.Plots(plotNo))
+                    SaveLineNameEntry(category, plotKey, Tolerances.LayoutConstants.Row2(plotNo))
                 Next plotNo
 
             Case 2
 
-                For stepNo = 1 To Tolerances.LayoutConstants.StepCount
+                For stepNo = 1 To Tolerances.LayoutConstants.Row3Count
                     stepKey = ResourceStrings.GetString(532636) & Trim(stepNo)
                     category = ResourceStrings.GetString(532617)
-                    SaveLineNameEntry(category, stepKey, Tolerances.LayoutConstants.Steps(stepNo))
+                    SaveLineNameEntry(category, stepKey, Tolerances.LayoutConstants.Row3(stepNo))
                 Next stepNo
 
         End Select
@@ -234,18 +234,18 @@ Partial Module ColorConversion
         Select Case tableKind
             Case 1
 
-                For plotNo = 1 To Tolerances.ChartOptions.PlotCount
+                For plotNo = 1 To Tolerances.ChartOptions.Row2Count
                     plotKey = ResourceStrings.GetString(262569) & Trim(plotNo)
                     category = ResourceStrings.GetString(532980)
-                    SaveLineStyleEntry(category, plotKey, Tolerances.ChartOptions.Plots(plotNo))
+                    SaveLineStyleEntry(category, plotKey, Tolerances.ChartOptions.Row2(plotNo))
                 Next plotNo
 
             Case 2
 
-                For stepNo = 1 To Tolerances.ChartOptions.StepCount
+                For stepNo = 1 To Tolerances.ChartOptions.Row3Count
                     stepKey = ResourceStrings.GetString(532636) & Trim(stepNo)
                     category = ResourceStrings.GetString(532980)
-                    SaveLineStyleEntry(category, stepKey, Tolerances.ChartOptions.Steps(stepNo))
+                    SaveLineStyleEntry(category, stepKey, Tolerances.ChartOptions.Row3(stepNo))
                 Next stepNo
 
         End Select
@@ -264,18 +264,18 @@ Partial Module ColorConversion
         Select Case tableKind
             Case 1
 
-                For plotNo = 1 To Tolerances.ButtonLayoutCounts.PlotCount
+                For plotNo = 1 To Tolerances.ButtonLayoutCounts.Row2Count
                     plotKey = ResourceStrings.GetString(262569) & Trim(plotNo)
                     category = ResourceStrings.GetString(532942)
-                    SaveLineOptionEntry(category, plotKey, Tolerances.ButtonLayoutCounts.Plots(plotNo))
+                    SaveLineOptionEntry(category, plotKey, Tolerances.ButtonLayoutCounts.Row2(plotNo))
                 Next plotNo
 
             Case 2
 
-                For stepNo = 1 To Tolerances.ButtonLayoutCounts.StepCount
+                For stepNo = 1 To Tolerances.ButtonLayoutCounts.Row3Count
                     stepKey = ResourceStrings.GetString(532636) & Trim(stepNo)
                     category = ResourceStrings.GetString(532942)
-                    SaveLineOptionEntry(category, stepKey, Tolerances.ButtonLayoutCounts.Steps(stepNo))
+                    SaveLineOptionEntry(category, stepKey, Tolerances.ButtonLayoutCounts.Row3(stepNo))
                 Next stepNo
 
         End Select
@@ -291,17 +291,17 @@ Partial Module ColorConversion
         Select Case tableKind
             Case 1
 
-                For plotNo = 1 To Tolerances.ColorPalettes.PlotCount
+                For plotNo = 1 To Tolerances.ColorPalettes.Row2Count
                     keyName = ResourceStrings.GetString(262569) & Trim(plotNo)
                     ' Palette values are written directly as trimmed text, with no per-entry save
                     ' helper.
-                    DpiScaler.WriteSetting(DpiScaler.ConfigScope.Default2, ResourceStrings.GetString(532925), keyName, Trim(Tolerances.ColorPalettes.Plots(plotNo)), True)
+                    DpiScaler.WriteSetting(DpiScaler.ConfigScope.Default2, ResourceStrings.GetString(532925), keyName, Trim(Tolerances.ColorPalettes.Row2(plotNo)), True)
                 Next plotNo
 
             Case 2
-                For stepNo = 1 To Tolerances.ColorPalettes.StepCount
+                For stepNo = 1 To Tolerances.ColorPalettes.Row3Count
                     keyName = ResourceStrings.GetString(532636) & Trim(stepNo)
-                    DpiScaler.WriteSetting(DpiScaler.ConfigScope.Default2, ResourceStrings.GetString(532925), keyName, Trim(Tolerances.ColorPalettes.Steps(stepNo)), True)
+                    DpiScaler.WriteSetting(DpiScaler.ConfigScope.Default2, ResourceStrings.GetString(532925), keyName, Trim(Tolerances.ColorPalettes.Row3(stepNo)), True)
                 Next stepNo
 
         End Select

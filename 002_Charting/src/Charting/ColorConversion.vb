@@ -211,42 +211,42 @@ Partial Module ColorConversion
         With Tolerances.ColorPalettes
             .BackColor = Drawing.Color.WhiteSmoke
             .PlotBackColor = Drawing.Color.White
-            .PaletteSize = 30
-            .SeriesLimit = 20
-            .GroupLimit = 20
+            .Row1Count = 30
+            .Row2Count = 20
+            .Row3Count = 20
             ' Index 0 is left unused. Slots 1 to PaletteSize are filled below, so the count must
             ' match PaletteSize.
-            ReDim .Palette(.PaletteSize)
-            .Palette(1) = -1
-            .Palette(2) = -10066330
-            .Palette(3) = -20047
-            .Palette(4) = -9807
-            .Palette(5) = -335
-            .Palette(6) = -4522063
-            .Palette(7) = -5113089
-            .Palette(8) = -4673025
-            .Palette(9) = -1986049
-            .Palette(10) = -19981
-            .Palette(11) = -3355444
-            .Palette(12) = -13421773
-            .Palette(13) = -131072
-            .Palette(14) = -97536
-            .Palette(15) = -66816
-            .Palette(16) = -14746112
-            .Palette(17) = -16715778
-            .Palette(18) = -15204098
-            .Palette(19) = -6618882
-            .Palette(20) = -130857
-            .Palette(21) = -6710887
-            .Palette(22) = -16777216
-            .Palette(23) = -7602176
-            .Palette(24) = -7583744
-            .Palette(25) = -4935168
-            .Palette(26) = -15692800
-            .Palette(27) = -16743284
-            .Palette(28) = -15925108
-            .Palette(29) = -11140980
-            .Palette(30) = -7602057
+            ReDim .Row1(.Row1Count)
+            .Row1(1) = -1
+            .Row1(2) = -10066330
+            .Row1(3) = -20047
+            .Row1(4) = -9807
+            .Row1(5) = -335
+            .Row1(6) = -4522063
+            .Row1(7) = -5113089
+            .Row1(8) = -4673025
+            .Row1(9) = -1986049
+            .Row1(10) = -19981
+            .Row1(11) = -3355444
+            .Row1(12) = -13421773
+            .Row1(13) = -131072
+            .Row1(14) = -97536
+            .Row1(15) = -66816
+            .Row1(16) = -14746112
+            .Row1(17) = -16715778
+            .Row1(18) = -15204098
+            .Row1(19) = -6618882
+            .Row1(20) = -130857
+            .Row1(21) = -6710887
+            .Row1(22) = -16777216
+            .Row1(23) = -7602176
+            .Row1(24) = -7583744
+            .Row1(25) = -4935168
+            .Row1(26) = -15692800
+            .Row1(27) = -16743284
+            .Row1(28) = -15925108
+            .Row1(29) = -11140980
+            .Row1(30) = -7602057
         End With
         InitializeColorTables()
     End Sub

@@ -59,7 +59,7 @@ Namespace Charting
                         ' With slice fill turned off, the default fill replaces the fill, but the
                         ' transparency chosen above is kept.
                         If PieChartType.PD.ShowSliceFill = 0 Then
-                            SliceStruct.Fill = ReportSettings.ButtonLayoutCounts.DefaultFillStruct(1)
+                            SliceStruct.Fill = Tolerances.ButtonLayoutCounts.Row1(1)
                         End If
 
                         'Border

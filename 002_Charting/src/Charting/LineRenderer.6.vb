@@ -70,7 +70,7 @@ Partial Module LineRenderer
                             .Shape.Value = -3
                             ' Groups 11 to 19 take palette entries 1 to 9, since j - 10 gives 1
                             ' for j = 11 and 9 for j = 19.
-                            .Fill.Initialize(Color.FromArgb(Tolerances.ColorPalettes.CDColors(j - 10)))
+                            .Fill.Initialize(Color.FromArgb(Tolerances.ColorPalettes.Row1(j - 10)))
                         Case 11 + 9
                             .Shape.Value = -3
                             .Fill.Initialize(Color.Gold)
@@ -79,18 +79,18 @@ Partial Module LineRenderer
                             ' Each block of 20 groups reuses palette entries 1 to 20 with a
                             ' different shape. For example, j = 25 gives CDColors(5) with shape
                             ' -4, and j = 45 gives CDColors(5) again with shape -5.
-                            .Fill.Initialize(Color.FromArgb(Tolerances.ColorPalettes.CDColors(j - 20 - 0)))
+                            .Fill.Initialize(Color.FromArgb(Tolerances.ColorPalettes.Row1(j - 20 - 0)))
                         Case 41 To 60
                             .Shape.Value = -5
-                            .Fill.Initialize(Color.FromArgb(Tolerances.ColorPalettes.CDColors(j - 20 - 20)))
+                            .Fill.Initialize(Color.FromArgb(Tolerances.ColorPalettes.Row1(j - 20 - 20)))
                         Case 61 To 80
                             .Shape.Value = -6
-                            .Fill.Initialize(Color.FromArgb(Tolerances.ColorPalettes.CDColors(j - 20 - 40)))
+                            .Fill.Initialize(Color.FromArgb(Tolerances.ColorPalettes.Row1(j - 20 - 40)))
                         Case Else
                             ' Groups above 80 index the palette as j - 80, so CDColors must hold
                             ' at least NumGroups - 80 entries or this throws.
                             .Shape.Value = -17
-                            .Fill.Initialize(Color.FromArgb(Tolerances.ColorPalettes.CDColors(j - 80)))
+                            .Fill.Initialize(Color.FromArgb(Tolerances.ColorPalettes.Row1(j - 80)))
                     End Select
 
                 End With 'Symbol values

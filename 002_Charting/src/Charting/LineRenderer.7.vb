@@ -78,15 +78,15 @@ Partial Module LineRenderer
 
         Select Case presetIndex
             Case 1 To 70
-                symbol = Tolerances.LayoutConstants.BasicSymbols(presetIndex).Clone
+                symbol = Tolerances.LayoutConstants.Row1(presetIndex).Clone
                 ColorConversion.PushSymbol(symbol)
             Case 71 To 90
-                symbol = Tolerances.LayoutConstants.ExtendedSymbols(presetIndex - Tolerances.LayoutConstants.BasicSymbolCount).Clone
+                symbol = Tolerances.LayoutConstants.Row2(presetIndex - Tolerances.LayoutConstants.Row1Count).Clone
                 ColorConversion.PushSymbol(symbol)
             Case 91 To 110
                 ' Both earlier table counts are subtracted, so the first special preset, 91, maps
                 ' just past the extended range.
-                symbol = Tolerances.LayoutConstants.SpecialSymbols(presetIndex - Tolerances.LayoutConstants.BasicSymbolCount - Tolerances.LayoutConstants.ExtendedSymbolCount).Clone
+                symbol = Tolerances.LayoutConstants.Row3(presetIndex - Tolerances.LayoutConstants.Row1Count - Tolerances.LayoutConstants.Row2Count).Clone
                 ColorConversion.PushSymbol(symbol)
         End Select
 

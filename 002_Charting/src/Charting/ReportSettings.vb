@@ -166,10 +166,10 @@ Module ReportSettings
         Public WidthCode As Integer
     End Class
 
-    ''' <summary>A table of symbol values: N entries in D.</summary>
+    ''' <summary>The text symbol tables of the symbol drop-downs: D(0) to D(N).</summary>
     Public Class SymbolTableType
         Public N As Integer
-        Public D() As Double
+        Public D() As ChartStructures.TextSymbolDetailStructure
     End Class
 
     ''' <summary>An operator of the formula language.</summary>
