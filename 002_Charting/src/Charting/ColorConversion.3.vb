@@ -119,12 +119,12 @@ Partial Module ColorConversion
             For i = 1 To .Row2Count
                 s = ResourceStrings.GetString(532617)
                 t = ResourceStrings.GetString(262569) & Trim$(CStr(i))
-                ReadSymbolDefinition(s, t, .Row2(i))
+                ReadSymbol(s, t, .Row2(i))
             Next
             For i = 1 To .Row3Count
                 t = ResourceStrings.GetString(532617)
                 s = ResourceStrings.GetString(532636) & Trim$(CStr(i))
-                ReadSymbolDefinition(t, s, .Row3(i))
+                ReadSymbol(t, s, .Row3(i))
             Next i
         End With
         With Tolerances.ButtonTable

@@ -151,7 +151,7 @@ Partial Module ColorConversion
                     ' Trim turns the number into text, so plot 3 is stored under the prefix
                     ' followed by "3".
                     keyName = ResourceStrings.GetString(262569) & Trim(plotNo)
-                    SaveGradientEntry(category, keyName, Tolerances.GradientSet.Row2(plotNo))
+                    SaveGradient(category, keyName, Tolerances.GradientSet.Row2(plotNo))
                 Next plotNo
 
             Case 2
@@ -161,7 +161,7 @@ Partial Module ColorConversion
                     ' first and the numbered key second, as in case 1.
                     keyName = ResourceStrings.GetString(532957)
                     category = ResourceStrings.GetString(532636) & Trim(stepNo)
-                    SaveGradientEntry(keyName, category, Tolerances.GradientSet.Row3(stepNo))
+                    SaveGradient(keyName, category, Tolerances.GradientSet.Row3(stepNo))
                 Next stepNo
 
         End Select
@@ -209,7 +209,7 @@ Partial Module ColorConversion
                 For plotNo = 1 To Tolerances.LayoutConstants.Row2Count
                     plotKey = ResourceStrings.GetString(262569) & Trim(plotNo)
                     category = ResourceStrings.GetString(532617)
-                    SaveLineNameEntry(category, plotKey, Tolerances.LayoutConstants.Row2(plotNo))
+                    SaveSymbol(category, plotKey, Tolerances.LayoutConstants.Row2(plotNo))
                 Next plotNo
 
             Case 2
@@ -217,7 +217,7 @@ Partial Module ColorConversion
                 For stepNo = 1 To Tolerances.LayoutConstants.Row3Count
                     stepKey = ResourceStrings.GetString(532636) & Trim(stepNo)
                     category = ResourceStrings.GetString(532617)
-                    SaveLineNameEntry(category, stepKey, Tolerances.LayoutConstants.Row3(stepNo))
+                    SaveSymbol(category, stepKey, Tolerances.LayoutConstants.Row3(stepNo))
                 Next stepNo
 
         End Select
@@ -237,7 +237,7 @@ Partial Module ColorConversion
                 For plotNo = 1 To Tolerances.ChartOptions.Row2Count
                     plotKey = ResourceStrings.GetString(262569) & Trim(plotNo)
                     category = ResourceStrings.GetString(532980)
-                    SaveLineStyleEntry(category, plotKey, Tolerances.ChartOptions.Row2(plotNo))
+                    SaveLine(category, plotKey, Tolerances.ChartOptions.Row2(plotNo))
                 Next plotNo
 
             Case 2
@@ -245,7 +245,7 @@ Partial Module ColorConversion
                 For stepNo = 1 To Tolerances.ChartOptions.Row3Count
                     stepKey = ResourceStrings.GetString(532636) & Trim(stepNo)
                     category = ResourceStrings.GetString(532980)
-                    SaveLineStyleEntry(category, stepKey, Tolerances.ChartOptions.Row3(stepNo))
+                    SaveLine(category, stepKey, Tolerances.ChartOptions.Row3(stepNo))
                 Next stepNo
 
         End Select
@@ -267,7 +267,7 @@ Partial Module ColorConversion
                 For plotNo = 1 To Tolerances.ButtonLayoutCounts.Row2Count
                     plotKey = ResourceStrings.GetString(262569) & Trim(plotNo)
                     category = ResourceStrings.GetString(532942)
-                    SaveLineOptionEntry(category, plotKey, Tolerances.ButtonLayoutCounts.Row2(plotNo))
+                    SaveFill(category, plotKey, Tolerances.ButtonLayoutCounts.Row2(plotNo))
                 Next plotNo
 
             Case 2
@@ -275,7 +275,7 @@ Partial Module ColorConversion
                 For stepNo = 1 To Tolerances.ButtonLayoutCounts.Row3Count
                     stepKey = ResourceStrings.GetString(532636) & Trim(stepNo)
                     category = ResourceStrings.GetString(532942)
-                    SaveLineOptionEntry(category, stepKey, Tolerances.ButtonLayoutCounts.Row3(stepNo))
+                    SaveFill(category, stepKey, Tolerances.ButtonLayoutCounts.Row3(stepNo))
                 Next stepNo
 
         End Select
@@ -361,6 +361,16 @@ Partial Module ColorConversion
     ''' <summary>Reads one stored symbol; a missing entry leaves the parser's default symbol.</summary>
     Public Sub ReadSymbol(ByVal section As String, ByVal key As String, ByRef symbol As ChartStructures.SymbolStructure)
         symbol.ParseFromString(DpiScaler.ReadSetting(DpiScaler.ConfigScope.Standard, section, key, "", 2000))
+    End Sub
+
+    ''' <summary>Stores one fill under section/key in its serialized form.</summary>
+    Public Sub SaveFill(ByVal section As String, ByVal key As String, ByVal fill As ChartStructures.FillStructure)
+        DpiScaler.WriteSetting(DpiScaler.ConfigScope.Standard, section, key, fill.Serialize, True)
+    End Sub
+
+    ''' <summary>Stores one gradient under section/key in its serialized form.</summary>
+    Public Sub SaveGradient(ByVal section As String, ByVal key As String, ByVal gradient As ChartStructures.GradientStructure)
+        DpiScaler.WriteSetting(DpiScaler.ConfigScope.Standard, section, key, gradient.Serialize, True)
     End Sub
 
     ''' <summary>Stores one line under section/key in its serialized form.</summary>
