@@ -62,10 +62,10 @@ Partial Module BootstrapModule
         xMin = AxisRangeCalculator.TransformValue(plot.Axis(2).Ref.Minimum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
         yMax = AxisRangeCalculator.TransformValue(plot.Axis(0).Ref.Maximum, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
         xMax = AxisRangeCalculator.TransformValue(plot.Axis(2).Ref.Maximum, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
-        yMinPixel = CInt(AxisGeometry.ScaleToPixel(yMin, yMin, plot.Axis(0).Intercept, plot.Axis(0).Slope))
-        yMaxPixel = CInt(AxisGeometry.ScaleToPixel(yMax, yMax, plot.Axis(0).Intercept, plot.Axis(0).Slope))
-        xMinPixel = CInt(AxisGeometry.ScaleToPixel(xMin, xMin, plot.Axis(2).Intercept, plot.Axis(2).Slope))
-        xMaxPixel = CInt(AxisGeometry.ScaleToPixel(xMax, xMax, plot.Axis(2).Intercept, plot.Axis(2).Slope))
+        yMinPixel = CInt(AxisGeometry.ToPixel(yMin, yMin, plot.Axis(0).Intercept, plot.Axis(0).Slope))
+        yMaxPixel = CInt(AxisGeometry.ToPixel(yMax, yMax, plot.Axis(0).Intercept, plot.Axis(0).Slope))
+        xMinPixel = CInt(AxisGeometry.ToPixel(xMin, xMin, plot.Axis(2).Intercept, plot.Axis(2).Slope))
+        xMaxPixel = CInt(AxisGeometry.ToPixel(xMax, xMax, plot.Axis(2).Intercept, plot.Axis(2).Slope))
 
         'Setup bars, ticks and lines
         If plot.DataBar(0).Active <> 0 And objectType = 24 Then
@@ -159,8 +159,8 @@ Partial Module BootstrapModule
             ' missing-value marker.
             If xValue <> -1.7E+308 And yValue <> -1.7E+308 Then
 
-                xPixelF = CSng(AxisGeometry.ScaleToPixel(xValue, xValue, plot.Axis(2).Intercept, plot.Axis(2).Slope))
-                yPixelF = CSng(AxisGeometry.ScaleToPixel(yValue, yValue, plot.Axis(0).Intercept, plot.Axis(0).Slope))
+                xPixelF = CSng(AxisGeometry.ToPixel(xValue, xValue, plot.Axis(2).Intercept, plot.Axis(2).Slope))
+                yPixelF = CSng(AxisGeometry.ToPixel(yValue, yValue, plot.Axis(0).Intercept, plot.Axis(0).Slope))
                 xPixel = CInt(xPixelF)
                 yPixel = CInt(yPixelF)
 
@@ -338,7 +338,7 @@ Partial Module BootstrapModule
                     If plot.DataTick(0).Active <> 0 Then
                         ' A tick tests only the coordinate along its own edge, so a point off the
                         ' other axis still gets a tick.
-                        If GeometryUtil.IsInRange(yValue, plot.Axis(0).Ref.Minimum, plot.Axis(0).Ref.Maximum) Then
+                        If AxisRangeCalculator.IsWithin(yValue, plot.Axis(0).Ref.Minimum, plot.Axis(0).Ref.Maximum) Then
                             ' Grp is set before the draw so the tick group knows which series it
                             ' is drawing.
                             leftTicks.Grp = groupIndex
@@ -363,7 +363,7 @@ Partial Module BootstrapModule
                     End If
 
                     If plot.DataTick(1).Active <> 0 Then
-                        If GeometryUtil.IsInRange(yValue, plot.Axis(0).Ref.Minimum, plot.Axis(0).Ref.Maximum) Then
+                        If AxisRangeCalculator.IsWithin(yValue, plot.Axis(0).Ref.Minimum, plot.Axis(0).Ref.Maximum) Then
                             rightTicks.Grp = groupIndex
                             If plot.Axis(1).Line.Active = 0 Then
                                 halfWidth = 0
@@ -382,7 +382,7 @@ Partial Module BootstrapModule
                     End If
 
                     If plot.DataTick(2).Active <> 0 Then
-                        If GeometryUtil.IsInRange(xValue, plot.Axis(3).Ref.Minimum, plot.Axis(3).Ref.Maximum) Then
+                        If AxisRangeCalculator.IsWithin(xValue, plot.Axis(3).Ref.Minimum, plot.Axis(3).Ref.Maximum) Then
                             topTicks.Grp = groupIndex
                             If plot.Axis(2).Line.Active = 0 Then
                                 halfWidth = 0
@@ -401,7 +401,7 @@ Partial Module BootstrapModule
                     End If
 
                     If plot.DataTick(3).Active <> 0 Then
-                        If GeometryUtil.IsInRange(xValue, plot.Axis(3).Ref.Minimum, plot.Axis(3).Ref.Maximum) Then
+                        If AxisRangeCalculator.IsWithin(xValue, plot.Axis(3).Ref.Minimum, plot.Axis(3).Ref.Maximum) Then
                             bottomTicks.Grp = groupIndex
                             If plot.Axis(3).Line.Active = 0 Then
                                 halfWidth = 0

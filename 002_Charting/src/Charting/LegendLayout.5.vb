@@ -59,7 +59,7 @@ Namespace Charting
                         ' With slice fill turned off, the default fill replaces the fill, but the
                         ' transparency chosen above is kept.
                         If PieChartType.PD.ShowSliceFill = 0 Then
-                            SliceStruct.Fill = ReportSettings.ButtonLayoutCounts.DefaultFillStruct(1)
+                            SliceStruct.Fill = Tolerances.ButtonLayoutCounts.Row1(1)
                         End If
 
                         'Border
@@ -124,7 +124,7 @@ Namespace Charting
                                 Legend.NumEntries = Legend.NumEntries + 1
 
                                 If .CustomTitle = 1 Then
-                                    AxisGeometry.CalcTextBoxDim(TLStructTitle, .TitleWidth, .TitleHeight, gr)
+                                    TextMeasurer.MeasureText(TLStructTitle, .TitleWidth, .TitleHeight, gr)
                                 Else
                                     .TitleWidth = 0
                                     .TitleHeight = 0
@@ -132,7 +132,7 @@ Namespace Charting
                                 TitleHeight = .TitleHeight
                                 TitleWidth = .TitleWidth
 
-                                AxisGeometry.CalcTextBoxDim(TLStructCheck, .TWidth, .THeight, gr)
+                                TextMeasurer.MeasureText(TLStructCheck, .TWidth, .THeight, gr)
                                 If .THeight > Legend.MaxTHeight Then
                                     Legend.MaxTHeight = .THeight
                                 End If

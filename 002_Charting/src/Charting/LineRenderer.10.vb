@@ -155,7 +155,7 @@ Partial Module LineRenderer
             ' A location that is not numeric falls back to the middle of the reference range. For
             ' example, Minimum 0 and Maximum 10 give 5.
             If IsNumeric(textLine.LocationH(textLine.LayType)) Then
-                ridder = AxisRangeCalculator.ToScale _
+                ridder = AxisRangeCalculator.TransformValue _
                           (CDbl(textLine.LocationH(textLine.LayType)), _
                           hAxis.Scale, hAxis.LogBaseId)
             Else
@@ -163,7 +163,7 @@ Partial Module LineRenderer
             End If
 
             If IsNumeric(textLine.LocationV(textLine.LayType)) Then
-                r2der = AxisRangeCalculator.ToScale _
+                r2der = AxisRangeCalculator.TransformValue _
                                    (CDbl(textLine.LocationV(textLine.LayType)), _
                                    vAxis.Scale, vAxis.LogBaseId)
             Else
@@ -198,7 +198,7 @@ Partial Module LineRenderer
                 Dim sngHtext As Single
 
                 'set text height
-                AxisGeometry.MeasureText _
+                TextMeasurer.MeasureText _
                  (textLine, sngWtext, _
                   sngHtext, gr)
 
@@ -227,7 +227,7 @@ Partial Module LineRenderer
             Dim sngHtext, sngWtext As Single
 
             'set text height
-            AxisGeometry.MeasureText _
+            TextMeasurer.MeasureText _
                  (textLine, sngWtext, sngHtext, gr)
 
             Dim intH, intV As Integer
@@ -308,7 +308,7 @@ Partial Module LineRenderer
             Dim sngHtext, sngWtext As Single
 
             'set text height
-            AxisGeometry.MeasureText _
+            TextMeasurer.MeasureText _
                   (textLine, sngHtext, sngWtext, gr)
 
             Dim intH, intV As Integer
@@ -446,7 +446,7 @@ Partial Module LineRenderer
             Dim sngHtext, sngWtext As Single
 
             'set text height
-            AxisGeometry.MeasureText _
+            TextMeasurer.MeasureText _
                  (textLine, sngWtext, sngHtext, gr)
 
             Dim leftPos As Single = posX - sngWtext / 2
@@ -500,7 +500,7 @@ Partial Module LineRenderer
             Dim sngHtext, sngWtext As Single
 
             'set text height
-            AxisGeometry.MeasureText _
+            TextMeasurer.MeasureText _
                  (textLine, sngWtext, sngHtext, gr)
 
             'define text location
