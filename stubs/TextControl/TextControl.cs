@@ -91,7 +91,9 @@ namespace TXTextControl
     {
         public DocumentTarget(string targetName) { TargetName = targetName; }
         public string TargetName { get; set; }
-        public string Name => TargetName;
+        string name;
+        /// <summary>The name shown for the target; the target name until one is given.</summary>
+        public string Name { get => name ?? TargetName; set => name = value; }
         public int Start { get; internal set; }
     }
     public class DocumentTargetCollection

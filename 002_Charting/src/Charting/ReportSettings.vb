@@ -100,6 +100,13 @@ Module ReportSettings
         Public outputTemplate As String
         Public StartupPath As String
         Public templateDir As String
+        ' AppendMode 1 appends each run to the output; ClearState 1 clears it once, then 2.
+        Public AppendMode As Integer
+        Public ClearState As Integer
+        ' The title count and heading of the selection's own report at a Level above 0.
+        Public Level As Integer
+        Public TitleCount As Integer
+        Public Heading As String
     End Class
 
     ''' <summary>The colors of the program's forms, lines and tables.</summary>
