@@ -117,7 +117,7 @@ Partial Public NotInheritable Class DescTables11
                 ' number is appended.
                 If g Mod 1000 = 0 Then
                     Charting.AppHelpers.Tick()
-                    Charting.RichTextHelper.AppendText(panel.RichTextBox_Notes, Charting.StringTable2.GetText(268331) + CStr(g))
+                    Charting.RichTextHelper.AppendNote(panel.RichTextBox_Notes, Charting.StringTable2.GetText(268331) + CStr(g))
                 End If
                 If vargrp(g) = group_No Then
                     ptt.Ngs = ptt.Ngs + 1
@@ -1378,7 +1378,7 @@ Partial Public NotInheritable Class DescTables11
         For row = 1 To rowCount
             If row Mod 1000 = 0 Then
                 Charting.AppHelpers.Tick()
-                Charting.RichTextHelper.AppendText(frm.RichTextBox_Notes, Charting.StringTable2.GetText(268331) + CStr(row))
+                Charting.RichTextHelper.AppendNote(frm.RichTextBox_Notes, Charting.StringTable2.GetText(268331) + CStr(row))
             End If
             If Charting.ConditionChecker.TryAdvance(row) Then
                 cell.Row = row

@@ -143,7 +143,7 @@ Namespace BRAVATRO
                     If row Mod 1000 = 0 Then
                         AppHelpers.Tick()
                         With PanelForm
-                            Call RichTextHelper.AppendText(.RichTextBox_Notes, StringTable2.GetText(268331) + CStr(row))
+                            Call RichTextHelper.AppendNote(.RichTextBox_Notes, StringTable2.GetText(268331) + CStr(row))
                         End With
                     End If
 

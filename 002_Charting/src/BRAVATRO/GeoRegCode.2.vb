@@ -33,7 +33,7 @@ Partial Public NotInheritable Class GeoRegCode
             ' Progress is refreshed only every 20 rows to keep the loop fast.
             If (I Mod 20) = 0 Then
                 Charting.AppHelpers.Tick()
-                Charting.RichTextHelper.SetText(_panelForm.RichTextBox_Notes, Charting.StringTable2.GetText(819517) & I)
+                Charting.RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, Charting.StringTable2.GetText(819517) & I)
             End If
             If Charting.ConditionChecker.TryAdvance(I) Then
                 Charting.ExportHelpers.ApplyRowValues(I, GRSummary.NumVars, _valueTypes, _rawValues, K)

@@ -282,7 +282,7 @@ Partial Public NotInheritable Class GeoRegCode
                 MySubModel.BIC_Q = -1.7E+308
             End If
             With w_Frm
-                RichTextHelper.AppendText(.RichTextBox_Notes, StringTable2.GetText(884118) & CStr(MySubModel.Iterations) & StringTable2.GetText(960674) & CStr(MySubModel.LogLike))
+                RichTextHelper.AppendNote(.RichTextBox_Notes, StringTable2.GetText(884118) & CStr(MySubModel.Iterations) & StringTable2.GetText(960674) & CStr(MySubModel.LogLike))
             End With
 
             TempReal = SumX - SumLogFactorialY - SumXLF + SumC0

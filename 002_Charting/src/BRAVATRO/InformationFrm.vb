@@ -25,7 +25,7 @@ Partial Public Class InformationFrm
         ' Any nonzero OutputIndex starts the box checked.
         Me.CheckBox_NoMoreMessage.Checked = OutputIndex
 
-        Charting.RichTextHelper.AppendRText(Me.RichTextBox_Notes, Note)
+        Charting.RichTextHelper.AppendNote(Me.RichTextBox_Notes, Note)
         Me._messageButtons = IconStyle
 
         Select Case Me._messageButtons

@@ -76,7 +76,7 @@ Public NotInheritable Class LP11Code
         ReportPrinter.SetTabStops(RulerStops(2), 7, 0.5, 2.5, 4.0, 5.5, 7, 7.5, 8, 0, 1, 1, 1, 1, 0, 0)
         For I = 1 To StatN
             If (GrpCount = 0) Then
-                RichTextHelper.AddText(Panel.RichTextBox_Notes, StringTable2.GetText(711806))
+                RichTextHelper.AppendNote(Panel.RichTextBox_Notes, StringTable2.GetText(711806))
                 Section2.TitleRuler = RulerStops(2)
                 ReportPrinter.PrintReport(Section2)
                 ReportPrinter.ApplyTabsToSelection(RulerStops(2), Section2)
@@ -174,7 +174,7 @@ Public NotInheritable Class LP11Code
             ' Items with Response 0 or below are neither printed nor counted toward MaxCount.
             If (Rows(I).Response > 0) Then
                 If (GrpCount = 0) Then
-                    RichTextHelper.AddText(Panel.RichTextBox_Notes, StringTable2.GetText(711806))
+                    RichTextHelper.AppendNote(Panel.RichTextBox_Notes, StringTable2.GetText(711806))
                     Section2.TitleRuler = RulerStops(3)
                     ReportPrinter.PrintReport(Section2)
                     ReportPrinter.ApplyTabsToSelection(RulerStops(3), Section2)

@@ -93,7 +93,7 @@ Public NotInheritable Class MILPcode
 		For Vbg = 1 To NumVars
 			If LineCount = 0 Then
 				user = Panel
-				RichTextHelper.AddText(user.RichTextBox_Notes, StringTable2.GetText(711806))
+				RichTextHelper.AppendNote(user.RichTextBox_Notes, StringTable2.GetText(711806))
 
 				Section2.TitleRuler = RulerStops(2)
 				ReportPrinter.PrintReport(Section2)
@@ -189,7 +189,7 @@ Public NotInheritable Class MILPcode
 			If Results(Vbg).Status > 0 Then
 				If LineCount = 0 Then
 					user = Panel
-					RichTextHelper.AddText(user.RichTextBox_Notes, StringTable2.GetText(711806))
+					RichTextHelper.AppendNote(user.RichTextBox_Notes, StringTable2.GetText(711806))
 					Section2.TitleRuler = RulerStops(3)
 					ReportPrinter.PrintReport(Section2)
 

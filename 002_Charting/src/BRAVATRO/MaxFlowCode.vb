@@ -76,7 +76,7 @@ Public NotInheritable Class MaxFlowCode
 
         'First pass - Check for missing values
 
-        RichTextHelper.AppendText(Form1.RichTextBox_Notes, StringTable2.GetText(713585))
+        RichTextHelper.AppendNote(Form1.RichTextBox_Notes, StringTable2.GetText(713585))
         Problems = 0
 
         ItoJ = New Object(0, 0) {}
@@ -116,7 +116,7 @@ Public NotInheritable Class MaxFlowCode
             ' progress without ticking.
             If I Mod 1000 = 0 Then
                 AppHelpers.Tick()
-                RichTextHelper.AppendText(Form1.RichTextBox_Notes, StringTable2.GetText(268331) & I)
+                RichTextHelper.AppendNote(Form1.RichTextBox_Notes, StringTable2.GetText(268331) & I)
             End If
             ' Both passes use the same row tests. Every node value looked up in the second pass
             ' has to be in the list built from the rows accepted here.
@@ -214,7 +214,7 @@ Public NotInheritable Class MaxFlowCode
         ' Second pass - Calculate statistics.  These are the main computations.
         For I = 1 To Arcs
             If I Mod 1000 = 0 Then
-                RichTextHelper.AppendText(Form1.RichTextBox_Notes, StringTable2.GetText(268331) & I)
+                RichTextHelper.AppendNote(Form1.RichTextBox_Notes, StringTable2.GetText(268331) & I)
             End If
 
             'Determine if row of data contains valid values.  If so, calculate

@@ -118,7 +118,7 @@ Public NotInheritable Class OutlierTests
                 If row Mod 1000 = 0 Then
                     AppHelpers.Tick()
                     With panelForm
-                        RichTextHelper.AddNote(.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(row))
+                        RichTextHelper.AppendNote(.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(row))
                     End With
                 End If
 
@@ -185,7 +185,7 @@ Public NotInheritable Class OutlierTests
                 If row Mod 1000 = 0 Then
                     AppHelpers.Tick()
                     With panelForm
-                        RichTextHelper.AddNote(.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(row))
+                        RichTextHelper.AppendNote(.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(row))
                     End With
                 End If
 
@@ -246,7 +246,7 @@ Public NotInheritable Class OutlierTests
             If i Mod 1000 = 0 Then
                 AppHelpers.Tick()
                 With panelForm
-                    RichTextHelper.AddNote(.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(i))
+                    RichTextHelper.AppendNote(.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(i))
                 End With
             End If
 

@@ -21,6 +21,8 @@ Partial Class OutputFrm
     Public PageFit As Integer
     ''' <summary>Set when the page format changed, so the fit is taken again.</summary>
     Public PageFormatChanged As Boolean
+    ''' <summary>Set when the document changed since it was started, loaded or saved.</summary>
+    Public DocumentChanged As Boolean
 
     Public Sub New(ByVal mode As DpiScaler.SizeMode, ByVal index As Integer)
         InitializeComponent()
@@ -34,6 +36,7 @@ Partial Class OutputFrm
         outlineTree1.Nodes.Clear()
         PreviousTargets = Nothing
         ApplySizeMode(_sizeMode)
+        DocumentChanged = False
     End Sub
 
     Public Sub ShowOutputFrm()
@@ -72,8 +75,31 @@ Partial Class OutputFrm
             Return False
         End Try
         Text = IO.Path.GetFileName(fileName)
+        DocumentChanged = False
         Return True
     End Function
+
+    ''' <summary>
+    ''' Before the window closes: a document that changed asks whether to save it. Yes saves it as
+    ''' rich text under the name asked for (Cancel there is Cancel); the answer is returned, and
+    ''' Cancel stops the closing. An unchanged document returns No without asking.
+    ''' </summary>
+    Public Function PromptForSave() As DialogResult
+        If Not DocumentChanged Then Return DialogResult.No
+        Dim answer As DialogResult = MessageBox.Show(StringTable2.GetText(271783) & Text & StringTable2.GetText(269294), StringTable2.GetText(271882), MessageBoxButtons.YesNoCancel, MessageBoxIcon.Exclamation)
+        If answer = DialogResult.Yes Then
+            Using dlg As New SaveFileDialog
+                If dlg.ShowDialog() <> DialogResult.OK Then Return DialogResult.Cancel
+                textControl1.Save(dlg.FileName, TXTextControl.StreamType.RichTextFormat)
+            End Using
+            DocumentChanged = False
+        End If
+        Return answer
+    End Function
+
+    Private Sub textControl1_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles textControl1.TextChanged
+        DocumentChanged = True
+    End Sub
 
     ''' <summary>Writes text at the input position in the given color and weight.</summary>
     Public Sub WriteNewLineColor(ByVal code As Integer, ByVal text As String, ByVal color As System.Drawing.Color, ByVal bold As Integer)

@@ -204,7 +204,7 @@ Partial Public NotInheritable Class Prop2Inference2014
             ReportWriter3.ComputeLogOddsTables(_options, _bootOptions, _panel)
         End If
 
-        RichTextHelper.SetUnicodeText(_panel.RichTextBox_Notes, StringTable2.GetText(1080049))
+        RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(1080049))
 
     End Sub
 

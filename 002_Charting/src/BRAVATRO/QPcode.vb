@@ -85,7 +85,7 @@ Public NotInheritable Class QPcode
 
         For kk = 1 To NC
             If mPi = 0 Then
-                RichTextHelper.SetSelectionRtf(MainPanel.RichTextBox_Notes, StringTable2.GetText(711806))
+                RichTextHelper.AppendNote(MainPanel.RichTextBox_Notes, StringTable2.GetText(711806))
                 Section2.TitleRuler = RulerStops(2)
                 ReportPrinter.PrintReport(Section2)
                 ReportPrinter.ApplyTabsToSelection(RulerStops(2), Section2)
@@ -191,7 +191,7 @@ Public NotInheritable Class QPcode
         For i1 = 1 To Savg
             If QPCrx(i1).gStdUS = 1 Or QPCrx(i1).gStdUS = 2 Or QPCrx(i1).gStdUS = 3 Then
                 If mPi = 0 Then
-                    RichTextHelper.SetSelectionRtf(MainPanel.RichTextBox_Notes, StringTable2.GetText(711806))
+                    RichTextHelper.AppendNote(MainPanel.RichTextBox_Notes, StringTable2.GetText(711806))
                     Section2.TitleRuler = RulerStops(3)
                     ReportPrinter.PrintReport(Section2)
                     ReportPrinter.ApplyTabsToSelection(RulerStops(3), Section2)

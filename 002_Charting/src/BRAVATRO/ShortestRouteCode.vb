@@ -78,7 +78,7 @@ Public NotInheritable Class ShortestRouteCode
         Dim Exist As Boolean
 
         'Initialise
-        Call Charting.RichTextHelper.SetText(Pan.RichTextBox_Notes, Charting.StringTable2.GetText(713585))
+        Call Charting.RichTextHelper.AppendNote(Pan.RichTextBox_Notes, Charting.StringTable2.GetText(713585))
         PCount = 0
         ReDim RankList(0, 0)
         ReDim Repeats(2)
@@ -111,7 +111,7 @@ Public NotInheritable Class ShortestRouteCode
             ' Progress is shown every 1000 rows.
             If L Mod 1000 = 0 Then
                 Call Charting.AppHelpers.Tick()
-                Call Charting.RichTextHelper.SetText(Pan.RichTextBox_Notes, Charting.StringTable2.GetText(268331) & L)
+                Call Charting.RichTextHelper.AppendNote(Pan.RichTextBox_Notes, Charting.StringTable2.GetText(268331) & L)
             End If
 
 
@@ -200,7 +200,7 @@ Public NotInheritable Class ShortestRouteCode
 
         For J = 1 To EndRes
             If J Mod 1000 = 0 Then
-                Call Charting.RichTextHelper.SetText(Pan.RichTextBox_Notes, Charting.StringTable2.GetText(268331) & J)
+                Call Charting.RichTextHelper.AppendNote(Pan.RichTextBox_Notes, Charting.StringTable2.GetText(268331) & J)
             End If
             ' The same row filter as the first pass is applied, so levels and arcs come from the
             ' same rows.

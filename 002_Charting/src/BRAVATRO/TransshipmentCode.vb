@@ -64,7 +64,7 @@ Namespace BRAVATRO
         Dim NRemove As Integer()
 
         Private Sub ReadData()
-            RichTextHelper.SetStatusText(PanelFrm.RichTextBox_Notes, StringTable2.GetText(713585))
+            RichTextHelper.AppendNote(PanelFrm.RichTextBox_Notes, StringTable2.GetText(713585))
             ReDim TData2(0, 0)
             ReDim NT(2)
             MaxFV = 100
@@ -104,7 +104,7 @@ Namespace BRAVATRO
                 ' Get next value
                 If P Mod 10 = 0 Then
                     AppHelpers.Tick()
-                    RichTextHelper.SetStatusText(PanelFrm.RichTextBox_Notes, StringTable2.GetText(268331) & CType(P, String))
+                    RichTextHelper.AppendNote(PanelFrm.RichTextBox_Notes, StringTable2.GetText(268331) & CType(P, String))
                 End If
                 If ConditionChecker.TryAdvance(P) Then
                     Dim Row As Integer = 0
@@ -190,7 +190,7 @@ Namespace BRAVATRO
             For P As Integer = 1 To FirstP
                 ' The arc pass only updates status every 1000 rows.
                 If P Mod 1000 = 0 Then
-                    RichTextHelper.SetStatusText(PanelFrm.RichTextBox_Notes, StringTable2.GetText(268331) & CType(P, String))
+                    RichTextHelper.AppendNote(PanelFrm.RichTextBox_Notes, StringTable2.GetText(268331) & CType(P, String))
                 End If
                 If ConditionChecker.TryAdvance(P) Then
                     Dim Row As Integer = 0

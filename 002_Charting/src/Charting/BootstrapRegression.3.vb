@@ -243,7 +243,7 @@ Partial Module BootstrapRegression
             For J = 1 To ColNum
                 If J Mod 1000 = 0 Then
                     AppHelpers.Tick()
-                    RichTextHelper.WriteStr(Frm.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(J))
+                    RichTextHelper.AppendNote(Frm.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(J))
                 End If
                 If Y(J) <> -1.7E+308 Then
                     XTmp = -Mean
@@ -261,7 +261,7 @@ Partial Module BootstrapRegression
             For J = 1 To ColNum
                 If J Mod 100 = 0 Then AppHelpers.Tick()
                 If J Mod 1000 = 0 Then
-                    RichTextHelper.WriteStr(Frm.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(J))
+                    RichTextHelper.AppendNote(Frm.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(J))
                 End If
                 If Not (Y(J) = -1.7E+308) And Yw(J) > 0.0# Then
                     XTmp = -Mean
