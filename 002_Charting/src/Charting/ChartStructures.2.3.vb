@@ -164,6 +164,52 @@ Partial Module ChartStructures
 			Initialize(c)
 		End Sub
 
+		''' <summary>The default fill: solid white, as a saved fill too short to read gives.</summary>
+		Friend Sub Initialize()
+			Initialize(Color.White)
+		End Sub
+
+		''' <summary>A solid fill of a 32-bit ARGB color.</summary>
+		Friend Sub Initialize(ByVal argb As Integer)
+			Initialize(Color.FromArgb(argb))
+		End Sub
+
+		''' <summary>
+		''' A gradient fill (BrushType 2) from the first ARGB color to the second; the solid color
+		''' stays the first, for a change back to a solid fill.
+		''' </summary>
+		Friend Sub Initialize(ByVal argb1 As Integer, ByVal argb2 As Integer)
+			Initialize(Color.FromArgb(argb1))
+			BrushType = 2
+			Gradient.Initialize(Color.FromArgb(argb1), Color.FromArgb(argb2))
+		End Sub
+
+		''' <summary>A gradient fill through three ARGB colors, evenly spaced.</summary>
+		Friend Sub Initialize(ByVal argb1 As Integer, ByVal argb2 As Integer, ByVal argb3 As Integer)
+			Initialize(Color.FromArgb(argb1))
+			BrushType = 2
+			Gradient.Initialize(argb1, argb2, argb3)
+		End Sub
+
+		''' <summary>
+		''' A two-color gradient of the given gradient type, turned by angle (degrees) around the
+		''' center (percent of the bounds).
+		''' </summary>
+		Friend Sub Initialize(ByVal kind As Integer, ByVal turn As Single, ByVal centerX As Single, ByVal centerY As Single, ByVal argb1 As Integer, ByVal argb2 As Integer)
+			Initialize(argb1, argb2)
+			GradientType = kind
+			Angle = turn
+			Center = New PointF(centerX, centerY)
+		End Sub
+
+		''' <summary>A gradient fill through six ARGB colors, turned by angle (degrees).</summary>
+		Friend Sub Initialize(ByVal turn As Single, ByVal argb1 As Integer, ByVal argb2 As Integer, ByVal argb3 As Integer, ByVal argb4 As Integer, ByVal argb5 As Integer, ByVal argb6 As Integer)
+			Initialize(Color.FromArgb(argb1))
+			BrushType = 2
+			Angle = turn
+			Gradient.SetColors(argb1, argb2, argb3, argb4, argb5, argb6)
+		End Sub
+
 		''' <summary>
 		''' Gradient and the X and Y arrays hold references, so they are copied rather than assigned
 		''' to keep the clone apart from the original.

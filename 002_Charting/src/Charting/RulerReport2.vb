@@ -109,13 +109,13 @@ Module RulerReport2
             For index = 1 To RowCount
                 key = StringTable2.GetText(262569) + Trim$(index)
                 section = StringTable2.GetText(532942)
-                ColorConversion.ReadFill(section, key, RowFills(index))
+                ColorConversion.LoadFill(section, key, RowFills(index))
             Next
 
             For index = 1 To ColumnCount
                 key = StringTable2.GetText(532636) + Trim$(index)
                 section = StringTable2.GetText(532942)
-                ColorConversion.ReadFill(section, key, ColumnFills(index))
+                ColorConversion.LoadFill(section, key, ColumnFills(index))
             Next
         End Sub
     End Structure
