@@ -245,7 +245,7 @@ Partial Public NotInheritable Class GridForm
             WorkbookState.IsTruncated = False
 
             ActivePane = ImportSettings.EditTarget.Grid
-            ExportHelpers.SetStatus("", False, True)
+            ExportHelpers.ShowStatus("", False, True)
 
 			' The cursor goes back to the first cell, scrolled to the top left, with a single-cell
 			' selection.

@@ -325,6 +325,7 @@ Partial Public NotInheritable Class GridForm
         Me.RecentPanel = New RENLEVO1.PanelNC()
         Me.TabPanel = New RENLEVO1.PanelNC()
         Me.TXT_DatasetName = New RENLEVO1.LabelNC()
+        Me.StatusLabel = New RENLEVO1.LabelNC()
         Me.TabLabel = New RENLEVO1.LabelNC()
         Me.PASSReadyButton = New RENLEVO1.ButtonOrange()
         Me.Button_PanelToggle = New RENLEVO1.ButtonNC()
@@ -2533,6 +2534,7 @@ Partial Public NotInheritable Class GridForm
         Me.PnlS0.Controls.Add(Me.EnhancedCodeToolTipLabelColumnRef)
         Me.PnlS0.Controls.Add(Me.EnhancedCodeToolTipLabelRowRef)
         Me.PnlS0.Controls.Add(Me.EnhancedCodeToolTipLabelDraggingRowCol)
+        Me.PnlS0.Controls.Add(Me.StatusLabel)
         Me.PnlS0.Dock = System.Windows.Forms.DockStyle.Left
         Me.PnlS0.Location = New System.Drawing.Point(0, 0)
         Me.PnlS0.Name = "PnlS0"
@@ -2584,6 +2586,15 @@ Partial Public NotInheritable Class GridForm
         Me.EnhancedCodeToolTipLabelDraggingRowCol.Size = New System.Drawing.Size(75, 32)
         Me.EnhancedCodeToolTipLabelDraggingRowCol.TabIndex = 2
         Me.EnhancedCodeToolTipLabelDraggingRowCol.Text = ""
+        '
+        'StatusLabel
+        '
+        Me.StatusLabel.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.StatusLabel.Location = New System.Drawing.Point(0, 0)
+        Me.StatusLabel.Name = "StatusLabel"
+        Me.StatusLabel.Size = New System.Drawing.Size(200, 32)
+        Me.StatusLabel.TabIndex = 3
+        Me.StatusLabel.Text = ""
         '
         'FpSpread2
         '
@@ -2947,6 +2958,7 @@ Partial Public NotInheritable Class GridForm
     Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
     Friend WithEvents TLPanel0 As RENLEVO1.PanelNC
     Friend WithEvents TXT_DatasetName As RENLEVO1.LabelNC
+    Friend WithEvents StatusLabel As RENLEVO1.LabelNC
     Friend WithEvents TabLabel As RENLEVO1.LabelNC
     Friend WithEvents TabPanel As RENLEVO1.PanelNC
     Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip

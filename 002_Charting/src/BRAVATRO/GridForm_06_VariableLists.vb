@@ -37,7 +37,7 @@ Partial Public NotInheritable Class GridForm
 
         Select Case ResizeType
             Case 0
-                If AllowMacroRecord Then MacroRecorder.RecordMacro(5017)
+                If AllowMacroRecord Then MacroRecorder.RecordCommand(5017)
                 DataSheet.Columns(0, DataSheet.ColumnCount - 1).ResetWidth()
                 DataSheet.Rows(0, DataSheet.RowCount - 1).ResetHeight()
                 VarInfoSheet.Columns(0, VarInfoSheet.ColumnCount - 1).ResetWidth()
@@ -45,10 +45,10 @@ Partial Public NotInheritable Class GridForm
                 Dim UseShortest As Boolean
                 ' Type 1 fits without UseShortest; any type other than 0 or 1 fits with it.
                 If ResizeType = 1 Then
-                    If AllowMacroRecord Then MacroRecorder.RecordMacro(5018)
+                    If AllowMacroRecord Then MacroRecorder.RecordCommand(5018)
                     UseShortest = False
                 Else
-                    If AllowMacroRecord Then MacroRecorder.RecordMacro(5019)
+                    If AllowMacroRecord Then MacroRecorder.RecordCommand(5019)
                     UseShortest = True
                 End If
 
@@ -57,11 +57,11 @@ Partial Public NotInheritable Class GridForm
                 ' Columns are fitted one at a time using 1-based column numbers. The variable-list
                 ' widths copy the sheet widths so both stay aligned.
                 For i As Integer = 0 To ReportSettings.SortColumnIndex - 1
-                    ExportHelpers.SetStatusBox("Resizing column " & CStr(i + 1) & " of " & CStr(ReportSettings.SortColumnIndex), False, True)
+                    ExportHelpers.ShowStatus("Resizing column " & CStr(i + 1) & " of " & CStr(ReportSettings.SortColumnIndex), False, True)
                     DataSheet.Columns(i).Width = ExportHelpers.AutoFitColumnWidth(DataSheet, i + 1, UseShortest, True, 0)
                     VarInfoSheet.Columns(i).Width = DataSheet.Columns(i).Width
                 Next i
-                ExportHelpers.SetStatusBox("Resizing rows", False, True)
+                ExportHelpers.ShowStatus("Resizing rows", False, True)
 
 
                 Dim defaultRowHeight As Integer = DataSheet.Rows.Default.Height
@@ -72,7 +72,7 @@ Partial Public NotInheritable Class GridForm
 
         End Select
 
-        ExportHelpers.SetStatusBox("", False, True)
+        ExportHelpers.ShowStatus("", False, True)
 
         FpSpread1.ResumeLayout()
 

@@ -60,7 +60,7 @@ Friend NotInheritable Class CellTextUndoAction2
         ' SkipRangeRefresh set.
         AppContext.ChartFormFactory.ActiveForm.SkipRangeRefresh = False
 
-        Call AppContext.ChartFormFactory.ActiveForm.SpreadControl.Focus()
+        Call AppContext.ChartFormFactory.ActiveForm.FpSpread1.Focus()
 
         Return True
     End Function
@@ -129,7 +129,7 @@ Friend NotInheritable Class CellTextUndoAction2
 
             AppContext.ChartFormFactory.ActiveForm.SkipRangeRefresh = False
 
-            Call AppContext.ChartFormFactory.ActiveForm.SpreadControl.Focus()
+            Call AppContext.ChartFormFactory.ActiveForm.FpSpread1.Focus()
 
             Return True
         End If

@@ -69,8 +69,8 @@ Friend NotInheritable Class ClipboardUndoAction2
                     namesRange = New CellRange(0, snapshot.FirstColumn - 1, 1, snapshot.ColumnCount)
                 End If
                 If namesRange IsNot Nothing Then
-                    If (namesRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VariableSheet, False)) Then
-                        namesText = SheetExportHelpers.ExportRangeToCsv(AppContext.ChartFormFactory.ActiveForm().VariableSheet(), namesRange, StringTable2.GetText(1238993))
+                    If (namesRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, False)) Then
+                        namesText = SheetExportHelpers.ExportRangeToCsv(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet(), namesRange, StringTable2.GetText(1238993))
                         If (namesText = "") Then
                             Return False
                         End If
@@ -89,8 +89,8 @@ Friend NotInheritable Class ClipboardUndoAction2
                     formatsRange = New CellRange(7, snapshot.FirstColumn - 1, 1, snapshot.ColumnCount)
                 End If
                 If (formatsRange IsNot Nothing) Then
-                    If (formatsRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VariableSheet, False)) Then
-                        formatsText = SheetExportHelpers.ExportRangeToCsv(AppContext.ChartFormFactory.ActiveForm().VariableSheet(), formatsRange, StringTable2.GetText(1239016))
+                    If (formatsRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, False)) Then
+                        formatsText = SheetExportHelpers.ExportRangeToCsv(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet(), formatsRange, StringTable2.GetText(1239016))
                         If (formatsText = "") Then
                             Return False
                         End If
@@ -120,7 +120,7 @@ Friend NotInheritable Class ClipboardUndoAction2
 
         ' Both sheets are cleared, so afterwards only the restored ranges are selected.
         AppContext.ChartFormFactory.ActiveForm().DataSheet().Models.Selection.ClearSelection()
-        AppContext.ChartFormFactory.ActiveForm().VariableSheet().Models.Selection.ClearSelection()
+        AppContext.ChartFormFactory.ActiveForm().VarInfoSheet().Models.Selection.ClearSelection()
 
         With dataRange
             ' Empty ranges are not added to the selection.
@@ -133,7 +133,7 @@ Friend NotInheritable Class ClipboardUndoAction2
         If (snapshot.IncludeNames) Then
             With namesRange
                 If (.RowCount > 0 And .ColumnCount > 0) Then
-                    AppContext.ChartFormFactory.ActiveForm().VariableSheet().Models.Selection.AddSelection(.Row, .Column, .RowCount, .ColumnCount)
+                    AppContext.ChartFormFactory.ActiveForm().VarInfoSheet().Models.Selection.AddSelection(.Row, .Column, .RowCount, .ColumnCount)
                 End If
             End With
 
@@ -143,7 +143,7 @@ Friend NotInheritable Class ClipboardUndoAction2
         If (snapshot.IncludeFormats) Then
             With formatsRange
                 If (.RowCount > 0 And .ColumnCount > 0) Then
-                    AppContext.ChartFormFactory.ActiveForm().VariableSheet().Models.Selection.AddSelection(.Row, .Column, .RowCount, .ColumnCount)
+                    AppContext.ChartFormFactory.ActiveForm().VarInfoSheet().Models.Selection.AddSelection(.Row, .Column, .RowCount, .ColumnCount)
                 End If
             End With
 
@@ -175,11 +175,11 @@ Friend NotInheritable Class ClipboardUndoAction2
 
 
         If (snapshot.IncludeNames) Then
-            If (namesRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VariableSheet, False)) Then
+            If (namesRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, False)) Then
                 If namesText <> "" Then
                     ' The names row is restored with the same range it was saved from, so the
                     ' columns line up with the data.
-                    SheetExportHelpers.ImportCsvToRange(AppContext.ChartFormFactory.ActiveForm().VariableSheet(), namesRange, namesText, True)
+                    SheetExportHelpers.ImportCsvToRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet(), namesRange, namesText, True)
                 End If
             Else
                 Return False
@@ -188,9 +188,9 @@ Friend NotInheritable Class ClipboardUndoAction2
         End If
 
         If (snapshot.IncludeFormats) Then
-            If (formatsRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VariableSheet, False)) Then
+            If (formatsRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, False)) Then
                 If formatsText <> "" Then
-                    SheetExportHelpers.ImportCsvToRange(AppContext.ChartFormFactory.ActiveForm().VariableSheet(), formatsRange, formatsText, True)
+                    SheetExportHelpers.ImportCsvToRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet(), formatsRange, formatsText, True)
                 End If
             Else
                 Return False
@@ -264,8 +264,8 @@ Friend NotInheritable Class ClipboardRestoreUndoAction
                     namesRange = New CellRange(0, clipboardSnapshot.FirstColumn - 1, 1, clipboardSnapshot.ColumnCount)
                 End If
                 If namesRange IsNot Nothing Then
-                    If (namesRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VariableSheet, False)) Then
-                        namesText = SheetExportHelpers.ExportRangeToCsv(AppContext.ChartFormFactory.ActiveForm().VariableSheet(), namesRange, StringTable2.GetText(1238993))
+                    If (namesRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, False)) Then
+                        namesText = SheetExportHelpers.ExportRangeToCsv(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet(), namesRange, StringTable2.GetText(1238993))
                         If (namesText = "") Then
                             Return False
                         End If
@@ -283,8 +283,8 @@ Friend NotInheritable Class ClipboardRestoreUndoAction
                     formatsRange = New CellRange(7, clipboardSnapshot.FirstColumn - 1, 1, clipboardSnapshot.ColumnCount)
                 End If
                 If (formatsRange IsNot Nothing) Then
-                    If (formatsRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VariableSheet, False)) Then
-                        formatsText = SheetExportHelpers.ExportRangeToCsv(AppContext.ChartFormFactory.ActiveForm().VariableSheet(), formatsRange, StringTable2.GetText(1239016))
+                    If (formatsRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, False)) Then
+                        formatsText = SheetExportHelpers.ExportRangeToCsv(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet(), formatsRange, StringTable2.GetText(1239016))
                         If (formatsText = "") Then
                             Return False
                         End If
@@ -311,7 +311,7 @@ Friend NotInheritable Class ClipboardRestoreUndoAction
 
         ' Both sheets are cleared, so only the restored ranges end up selected.
         AppContext.ChartFormFactory.ActiveForm().DataSheet().Models.Selection.ClearSelection()
-        AppContext.ChartFormFactory.ActiveForm().VariableSheet().Models.Selection.ClearSelection()
+        AppContext.ChartFormFactory.ActiveForm().VarInfoSheet().Models.Selection.ClearSelection()
 
         With dataRange
             If (.RowCount > 0 And .ColumnCount > 0) Then
@@ -323,7 +323,7 @@ Friend NotInheritable Class ClipboardRestoreUndoAction
         If (clipboardSnapshot.IncludeNames) Then
             With namesRange
                 If (.RowCount > 0 And .ColumnCount > 0) Then
-                    AppContext.ChartFormFactory.ActiveForm().VariableSheet().Models.Selection.AddSelection(.Row, .Column, .RowCount, .ColumnCount)
+                    AppContext.ChartFormFactory.ActiveForm().VarInfoSheet().Models.Selection.AddSelection(.Row, .Column, .RowCount, .ColumnCount)
                 End If
             End With
 
@@ -333,7 +333,7 @@ Friend NotInheritable Class ClipboardRestoreUndoAction
         If (clipboardSnapshot.IncludeFormats) Then
             With formatsRange
                 If (.RowCount > 0 And .ColumnCount > 0) Then
-                    AppContext.ChartFormFactory.ActiveForm().VariableSheet().Models.Selection.AddSelection(.Row, .Column, .RowCount, .ColumnCount)
+                    AppContext.ChartFormFactory.ActiveForm().VarInfoSheet().Models.Selection.AddSelection(.Row, .Column, .RowCount, .ColumnCount)
                 End If
             End With
 
@@ -363,9 +363,9 @@ Friend NotInheritable Class ClipboardRestoreUndoAction
 
 
         If (clipboardSnapshot.IncludeNames) Then
-            If (namesRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VariableSheet, False)) Then
+            If (namesRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, False)) Then
                 If namesText <> "" Then
-                    SheetExportHelpers.ImportCsvToRange(AppContext.ChartFormFactory.ActiveForm().VariableSheet(), namesRange, namesText, True)
+                    SheetExportHelpers.ImportCsvToRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet(), namesRange, namesText, True)
                 End If
             Else
                 Return False
@@ -374,9 +374,9 @@ Friend NotInheritable Class ClipboardRestoreUndoAction
         End If
 
         If (clipboardSnapshot.IncludeFormats) Then
-            If (formatsRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VariableSheet, False)) Then
+            If (formatsRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, False)) Then
                 If formatsText <> "" Then
-                    SheetExportHelpers.ImportCsvToRange(AppContext.ChartFormFactory.ActiveForm().VariableSheet(), formatsRange, formatsText, True)
+                    SheetExportHelpers.ImportCsvToRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet(), formatsRange, formatsText, True)
                 End If
             Else
                 Return False

@@ -114,7 +114,7 @@ Friend NotInheritable Class PasteUndoAction : Inherits UndoAction
         ' Layout is suspended only for flagged runs. Because the Catch below swallows errors,
         ' ResumeLayout still runs when a write fails.
         If Suspend_SetActiveCell = True Then
-            My.Forms.ActiveForm.DataSpread().SuspendLayout()
+            My.Forms.ActiveForm.FpSpread1().SuspendLayout()
         End If
 
         Dim co As Integer
@@ -190,7 +190,7 @@ Friend NotInheritable Class PasteUndoAction : Inherits UndoAction
         End Try
 
         If Suspend_SetActiveCell = True Then
-            My.Forms.ActiveForm.DataSpread().ResumeLayout()
+            My.Forms.ActiveForm.FpSpread1().ResumeLayout()
         End If
     End Sub
 

@@ -18,8 +18,8 @@ Namespace Charting
         ''' <summary>The data sheet and its mirror (the variable sheet above it) keep the same column widths.</summary>
         Private Sub resizeColumnLock(ByVal column As Integer, ByVal width As Integer)
             If Me.spreadsheet Is AppContext.ChartFormFactory.ActiveForm().DataSheet Then
-                AppContext.ChartFormFactory.ActiveForm().MirrorSheet().SetColumnWidth(column, width)
-            ElseIf Me.spreadsheet Is AppContext.ChartFormFactory.ActiveForm().MirrorSheet() Then
+                AppContext.ChartFormFactory.ActiveForm().VarInfoSheet().SetColumnWidth(column, width)
+            ElseIf Me.spreadsheet Is AppContext.ChartFormFactory.ActiveForm().VarInfoSheet() Then
                 AppContext.ChartFormFactory.ActiveForm().DataSheet.SetColumnWidth(column, width)
             End If
         End Sub

@@ -35,8 +35,8 @@ Partial Friend NotInheritable Class ColumnWidthUndoAction2
     ''' <summary>The data sheet and its mirror (the variable sheet above it) keep the same column widths.</summary>
     Private Sub ApplyColumnWidth(ByVal column As Integer, ByVal width As Integer)
         If Sheet Is AppContext.ChartFormFactory.ActiveForm.DataSheet Then
-            AppContext.ChartFormFactory.ActiveForm.MirrorSheet.SetColumnWidth(column, width)
-        ElseIf Sheet Is AppContext.ChartFormFactory.ActiveForm.MirrorSheet Then
+            AppContext.ChartFormFactory.ActiveForm.VarInfoSheet.SetColumnWidth(column, width)
+        ElseIf Sheet Is AppContext.ChartFormFactory.ActiveForm.VarInfoSheet Then
             AppContext.ChartFormFactory.ActiveForm.DataSheet.SetColumnWidth(column, width)
         End If
     End Sub

@@ -263,7 +263,7 @@ Partial Module ConditionChecker
 		Dim d As Integer
 		Try
 			With AppContext.ChartFormFactory.ActiveForm()
-				AppContext.ChartFormFactory.ActiveForm().DataSpread().SuspendLayout()
+				AppContext.ChartFormFactory.ActiveForm().FpSpread1().SuspendLayout()
 				If .Context.DataLoaded Then
 					If .Context.HasFilter Then
 						' M keeps the row count from before the filter, so rows that drop out can
@@ -297,7 +297,7 @@ Partial Module ConditionChecker
 						For d = .Context.DataSets(0).RowCount + 1 To M
 							AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(d - 1).ResetBackColor()
 							AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(d - 1).Tag = False
-							AppContext.ChartFormFactory.ActiveForm().DataSheet().RowHeader.Rows(d - 1).Font = New Font(AppContext.ChartFormFactory.ActiveForm().DataSpread().Font, FontStyle.Regular)
+							AppContext.ChartFormFactory.ActiveForm().DataSheet().RowHeader.Rows(d - 1).Font = New Font(AppContext.ChartFormFactory.ActiveForm().FpSpread1().Font, FontStyle.Regular)
 							AppContext.ChartFormFactory.ActiveForm().DataSheet().RowHeader.Rows(d - 1).ForeColor = cFColor
 							AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(d - 1).ForeColor = cFColor
 							AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(d - 1).Visible = True
@@ -310,12 +310,12 @@ Partial Module ConditionChecker
 				End If
 			End With
 		Catch ex As Exception
-			AppContext.ChartFormFactory.ActiveForm().DataSpread().ResumeLayout()
+			AppContext.ChartFormFactory.ActiveForm().FpSpread1().ResumeLayout()
 			LineParser.ReportError()
 		End Try
 		SetEditMode(False, False)
 LabelH:
-		AppContext.ChartFormFactory.ActiveForm().DataSpread().ResumeLayout()
+		AppContext.ChartFormFactory.ActiveForm().FpSpread1().ResumeLayout()
 	End Sub
 #End Region
 End Module

@@ -35,24 +35,24 @@ Partial Friend Module ConditionChecker
 
             ' A nonzero result means the row passes the filter. Zero means it is excluded.
             If MathHelper.ReadDouble(.Context.Statements(0).Result) <> 0.0 Then
-                AppContext.ChartFormFactory.ActiveForm().Sheet().Rows(.Context.CaseRows(0).obsIndex - 1).ResetBackColor()
+                AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(.Context.CaseRows(0).obsIndex - 1).ResetBackColor()
                 ' Tag holds the excluded state of the row: False here, True in the branch below.
-                AppContext.ChartFormFactory.ActiveForm().Sheet().Rows(.Context.CaseRows(0).obsIndex - 1).Tag = False
-                AppContext.ChartFormFactory.ActiveForm().Sheet().Rows(.Context.CaseRows(0).obsIndex - 1).ForeColor = Nothing
-                AppContext.ChartFormFactory.ActiveForm().Sheet().RowHeader.Rows(.Context.CaseRows(0).obsIndex - 1).ForeColor = Color.Green
-                AppContext.ChartFormFactory.ActiveForm().Sheet().RowHeader.Rows(.Context.CaseRows(0).obsIndex - 1).Font = New Font(AppContext.ChartFormFactory.ActiveForm().Spread().Font, FontStyle.Bold)
+                AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(.Context.CaseRows(0).obsIndex - 1).Tag = False
+                AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(.Context.CaseRows(0).obsIndex - 1).ForeColor = Nothing
+                AppContext.ChartFormFactory.ActiveForm().DataSheet().RowHeader.Rows(.Context.CaseRows(0).obsIndex - 1).ForeColor = Color.Green
+                AppContext.ChartFormFactory.ActiveForm().DataSheet().RowHeader.Rows(.Context.CaseRows(0).obsIndex - 1).Font = New Font(AppContext.ChartFormFactory.ActiveForm().FpSpread1().Font, FontStyle.Bold)
                 ' This is set explicitly so that a row hidden by an earlier evaluation reappears
                 ' once it passes again.
-                AppContext.ChartFormFactory.ActiveForm().Sheet().Rows(.Context.CaseRows(0).obsIndex - 1).Visible = True
+                AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(.Context.CaseRows(0).obsIndex - 1).Visible = True
             Else
-                AppContext.ChartFormFactory.ActiveForm().Sheet().Rows(.Context.CaseRows(0).obsIndex - 1).BackColor = Color.WhiteSmoke
-                AppContext.ChartFormFactory.ActiveForm().Sheet().Rows(.Context.CaseRows(0).obsIndex - 1).ForeColor = Color.Gray
-                AppContext.ChartFormFactory.ActiveForm().Sheet().Rows(.Context.CaseRows(0).obsIndex - 1).Tag = True
-                AppContext.ChartFormFactory.ActiveForm().Sheet().RowHeader.Rows(.Context.CaseRows(0).obsIndex - 1).Font = New Font(AppContext.ChartFormFactory.ActiveForm().Spread().Font, FontStyle.Regular)
-                AppContext.ChartFormFactory.ActiveForm().Sheet().RowHeader.Rows(.Context.CaseRows(0).obsIndex - 1).ForeColor = Color.Gray
+                AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(.Context.CaseRows(0).obsIndex - 1).BackColor = Color.WhiteSmoke
+                AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(.Context.CaseRows(0).obsIndex - 1).ForeColor = Color.Gray
+                AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(.Context.CaseRows(0).obsIndex - 1).Tag = True
+                AppContext.ChartFormFactory.ActiveForm().DataSheet().RowHeader.Rows(.Context.CaseRows(0).obsIndex - 1).Font = New Font(AppContext.ChartFormFactory.ActiveForm().FpSpread1().Font, FontStyle.Regular)
+                AppContext.ChartFormFactory.ActiveForm().DataSheet().RowHeader.Rows(.Context.CaseRows(0).obsIndex - 1).ForeColor = Color.Gray
                 ' Excluded rows are only greyed unless HideExcluded is set. Visibility is never
                 ' changed here when the setting is off.
-                If .Context.HideExcluded Then AppContext.ChartFormFactory.ActiveForm().Sheet().Rows(.Context.CaseRows(0).obsIndex - 1).Visible = False
+                If .Context.HideExcluded Then AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(.Context.CaseRows(0).obsIndex - 1).Visible = False
             End If
         End With
     End Sub
@@ -135,13 +135,13 @@ Partial Friend Module ConditionChecker
         ' All header renderers are cleared first, so markers from a previous transform or filter
         ' setup do not remain.
         For i = 1 To ReportSettings.SortColumnIndex
-            AppContext.ChartFormFactory.ActiveForm().Sheet().ColumnHeader.Cells(0, i - 1).Renderer = Nothing
+            AppContext.ChartFormFactory.ActiveForm().DataSheet().ColumnHeader.Cells(0, i - 1).Renderer = Nothing
         Next
         With AppContext.ChartFormFactory.ActiveForm()
             If .TransformTable.IsActive Then
                 For j = 1 To .TransformTable.TransformCount
                     If .TransformTable.Transforms(j).Format = ImportSettings.ValueFormat.Calculated Then
-                        AppContext.ChartFormFactory.ActiveForm().Sheet().ColumnHeader.Cells(0, .TransformTable.Transforms(j).TargetColumn - 1).Renderer = AppContext.ChartFormFactory.ActiveForm().ECHR_Trans
+                        AppContext.ChartFormFactory.ActiveForm().DataSheet().ColumnHeader.Cells(0, .TransformTable.Transforms(j).TargetColumn - 1).Renderer = AppContext.ChartFormFactory.ActiveForm().ECHR_Trans
                     End If
                 Next
             End If
@@ -154,10 +154,10 @@ Partial Friend Module ConditionChecker
                     For i2 = 1 To .Context.Statements(0).ItemCount
                         ' VarCodes are 1-based column numbers, hence the -1 for the header cell.
                         cVarCodeX = .Context.Statements(0).VarCodes(i2)
-                        If AppContext.ChartFormFactory.ActiveForm().Sheet().Columns(cVarCodeX - 1).Locked Then
-                            AppContext.ChartFormFactory.ActiveForm().Sheet().ColumnHeader.Cells(0, cVarCodeX - 1).Renderer = AppContext.ChartFormFactory.ActiveForm().ECHR_TransFilter
+                        If AppContext.ChartFormFactory.ActiveForm().DataSheet().Columns(cVarCodeX - 1).Locked Then
+                            AppContext.ChartFormFactory.ActiveForm().DataSheet().ColumnHeader.Cells(0, cVarCodeX - 1).Renderer = AppContext.ChartFormFactory.ActiveForm().ECHR_TransFilter
                         Else
-                            AppContext.ChartFormFactory.ActiveForm().Sheet().ColumnHeader.Cells(0, cVarCodeX - 1).Renderer = AppContext.ChartFormFactory.ActiveForm().ECHR_Filter
+                            AppContext.ChartFormFactory.ActiveForm().DataSheet().ColumnHeader.Cells(0, cVarCodeX - 1).Renderer = AppContext.ChartFormFactory.ActiveForm().ECHR_Filter
                         End If
                     Next
                 End If
@@ -184,7 +184,7 @@ Partial Friend Module ConditionChecker
 
                     ' This pairs with ResumeLayout at the end, which runs only when Update is
                     ' False.
-                    AppContext.ChartFormFactory.ActiveForm().Spread().SuspendLayout()
+                    AppContext.ChartFormFactory.ActiveForm().FpSpread1().SuspendLayout()
                     Call ApplyColumnRenderers()
                     Call ShowGridRows(True, 1, 1)
 
@@ -223,7 +223,7 @@ Partial Friend Module ConditionChecker
             If AppContext.ChartFormFactory.ActiveForm().GrdFrmLoadedFlag Then .Context.FilterChanged = True
             If Not Update Then
                 Call ExportHelpers.ShowStatus("", True, True)
-                AppContext.ChartFormFactory.ActiveForm().Spread().ResumeLayout()
+                AppContext.ChartFormFactory.ActiveForm().FpSpread1().ResumeLayout()
                 System.Windows.Forms.Cursor.Current = Cursors.Default
             End If
 

@@ -12,7 +12,7 @@ Partial Module ConditionChecker
 
 		'reset the visible property
 		ExportHelpers.ShowStatus(StringTable2.GetText(519522), True, True)
-		AppContext.ChartFormFactory.ActiveForm().SpreadControl().SuspendLayout()
+		AppContext.ChartFormFactory.ActiveForm().FpSpread1().SuspendLayout()
 		' Sheet rows are 0-based, so loop counter i addresses row i - 1 here and below.
 		For i = 1 To ReportSettings.SpdMax
 			AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(i - 1).Visible = True
@@ -28,7 +28,7 @@ Partial Module ConditionChecker
 			' Tag = True is the mark SetFilterMode reads to hide a row, so clearing it means no
 			' row is hidden when filtering is next turned on.
 			AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(i - 1).Tag = False
-			AppContext.ChartFormFactory.ActiveForm().DataSheet().RowHeader.Rows(i - 1).Font = New Font(AppContext.ChartFormFactory.ActiveForm().SpreadControl().Font, FontStyle.Regular)
+			AppContext.ChartFormFactory.ActiveForm().DataSheet().RowHeader.Rows(i - 1).Font = New Font(AppContext.ChartFormFactory.ActiveForm().FpSpread1().Font, FontStyle.Regular)
 			AppContext.ChartFormFactory.ActiveForm().DataSheet().RowHeader.Rows(i - 1).ForeColor = oldColor
 			AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(i - 1).ForeColor = oldColor
 		Next i
@@ -48,7 +48,7 @@ Partial Module ConditionChecker
 			If Not Quiet Then
 				AppHelpers.Tick()
 			End If
-			AppContext.ChartFormFactory.ActiveForm().SpreadControl().SuspendLayout()
+			AppContext.ChartFormFactory.ActiveForm().FpSpread1().SuspendLayout()
 			'Show an hour glass
 			System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 			If filterOn Then
@@ -90,7 +90,7 @@ Partial Module ConditionChecker
 				.Context.FilterChanged = True
 			End If
 		End With
-		AppContext.ChartFormFactory.ActiveForm().SpreadControl().ResumeLayout()
+		AppContext.ChartFormFactory.ActiveForm().FpSpread1().ResumeLayout()
 		' Remove the hour glass
 		System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 	End Sub

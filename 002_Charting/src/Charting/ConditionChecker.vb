@@ -16,10 +16,10 @@ Partial Module ConditionChecker
         ' column 8 of VarSheet up to SortColumnIndex - 1, plus the no-variable cell.
         If varNo < 0 Then
             AppContext.ChartFormFactory.ActiveForm.DataSheet.Cells(9, 0).ForeColor = defaultColor
-            AppContext.ChartFormFactory.ActiveForm.VarSheet.Cells(0, 9).ForeColor = defaultColor
+            AppContext.ChartFormFactory.ActiveForm.VarInfoSheet.Cells(0, 9).ForeColor = defaultColor
 
             AppContext.ChartFormFactory.ActiveForm.DataSheet.Cells(8, 0, 8, ReportSettings.SortColumnIndex - 1).ForeColor = defaultColor
-            AppContext.ChartFormFactory.ActiveForm.VarSheet.Cells(0, 8, ReportSettings.SortColumnIndex - 1, 8).ForeColor = defaultColor
+            AppContext.ChartFormFactory.ActiveForm.VarInfoSheet.Cells(0, 8, ReportSettings.SortColumnIndex - 1, 8).ForeColor = defaultColor
         Else
 
             If hasError Then
@@ -32,10 +32,10 @@ Partial Module ConditionChecker
             ' cell (2, 8); varNo 0 marks a condition with no variable.
             If varNo > 0 Then
                 AppContext.ChartFormFactory.ActiveForm.DataSheet.Cells(8, varNo - 1).ForeColor = cellColor
-                AppContext.ChartFormFactory.ActiveForm.VarSheet.Cells(varNo - 1, 8).ForeColor = cellColor
+                AppContext.ChartFormFactory.ActiveForm.VarInfoSheet.Cells(varNo - 1, 8).ForeColor = cellColor
             Else
                 AppContext.ChartFormFactory.ActiveForm.DataSheet.Cells(9, 0).ForeColor = cellColor
-                AppContext.ChartFormFactory.ActiveForm.VarSheet.Cells(0, 9).ForeColor = cellColor
+                AppContext.ChartFormFactory.ActiveForm.VarInfoSheet.Cells(0, 9).ForeColor = cellColor
             End If
         End If
 
@@ -315,7 +315,7 @@ ErrLbL:
 
 
             ' Recorded only when validation succeeds.
-            MacroRecorder.Record(5020)
+            MacroRecorder.RecordCommand(5020)
 
         Else
 

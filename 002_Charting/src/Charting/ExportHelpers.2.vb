@@ -218,16 +218,16 @@ Partial Module ExportHelpers
         Else
             interval = 100
         End If
-        AppContext.ChartFormFactory.ActiveForm.SpreadControl.SuspendLayout()
+        AppContext.ChartFormFactory.ActiveForm.FpSpread1.SuspendLayout()
         For row = 1 To rowCount
             If row Mod interval = 0 Then
                 batchCount = batchCount + 1
                 ' Layout is resumed to repaint at the first report and then every 20th report.
                 ' With a 200-row interval, that is row 200, then row 4200, then row 8200.
                 If row = interval Or batchCount = 20 Then
-                    AppContext.ChartFormFactory.ActiveForm.SpreadControl.ResumeLayout()
+                    AppContext.ChartFormFactory.ActiveForm.FpSpread1.ResumeLayout()
                     ShowStatus(StringTable2.GetText(1228391) & row, True, True)
-                    AppContext.ChartFormFactory.ActiveForm.SpreadControl.SuspendLayout()
+                    AppContext.ChartFormFactory.ActiveForm.FpSpread1.SuspendLayout()
                     batchCount = 0
                 Else
                     ShowStatus(StringTable2.GetText(1228391) & row, False, True)
@@ -288,7 +288,7 @@ Partial Module ExportHelpers
             ' Widths are stored DPI-independent and scaled to the current DPI on load. The same
             ' width is applied to the mirror sheet.
             sheet.SetColumnWidth(column, CType(DpiScaler.ScaleByDpi(CDbl(width)), Integer))
-            AppContext.ChartFormFactory.ActiveForm.MirrorSheet.SetColumnWidth(column, CType(DpiScaler.ScaleByDpi(CDbl(width)), Integer))
+            AppContext.ChartFormFactory.ActiveForm.VarInfoSheet.SetColumnWidth(column, CType(DpiScaler.ScaleByDpi(CDbl(width)), Integer))
             ' A True flag means the default font was used, and no font fields follow.
             If Not file.ReadBoolean() Then
                 style = FontStyle.Regular
@@ -358,7 +358,7 @@ Partial Module ExportHelpers
         If col.Font IsNot Nothing Then
             ' This is a reference comparison, so only the control's own Font object counts as
             ' default. The default is written as a lone True flag, with no font fields.
-            If col.Font IsNot AppContext.ChartFormFactory.ActiveForm.SpreadControl.Font Then
+            If col.Font IsNot AppContext.ChartFormFactory.ActiveForm.FpSpread1.Font Then
                 file.Write(False)
                 file.Write(col.Font.Bold)
                 file.Write(col.Font.Italic)

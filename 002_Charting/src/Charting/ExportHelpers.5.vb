@@ -224,12 +224,12 @@ Partial Module ExportHelpers
             If .PrintType = FarPoint.Win.Spread.PrintType.CellRange Then
                 ' -1 at either end means unset. Both ends are then reset to cover the non-empty
                 ' rows, so an empty sheet gives RowEnd -1.
-                If .RowStart = -1 Or .RowEnd = -1 Then .RowStart = 0 : .RowEnd = AppContext.ChartFormFactory.ActiveForm().ActiveSheet().NonEmptyRowCount - 1
-                If .ColStart = -1 Or .ColEnd = -1 Then .ColStart = 0 : .ColEnd = AppContext.ChartFormFactory.ActiveForm().ActiveSheet().NonEmptyColumnCount - 1
+                If .RowStart = -1 Or .RowEnd = -1 Then .RowStart = 0 : .RowEnd = AppContext.ChartFormFactory.ActiveForm().DataSheet().NonEmptyRowCount - 1
+                If .ColStart = -1 Or .ColEnd = -1 Then .ColStart = 0 : .ColEnd = AppContext.ChartFormFactory.ActiveForm().DataSheet().NonEmptyColumnCount - 1
             End If
             .ShowPrintDialog = True
-            AppContext.ChartFormFactory.ActiveForm().ActiveSheet().PrintInfo = AppHelpers.CloneObject(settings)
-            AppContext.ChartFormFactory.ActiveForm().SpreadControl().PrintSheet(AppContext.ChartFormFactory.ActiveForm().ActiveSheet())
+            AppContext.ChartFormFactory.ActiveForm().DataSheet().PrintInfo = AppHelpers.CloneObject(settings)
+            AppContext.ChartFormFactory.ActiveForm().FpSpread1().PrintSheet(AppContext.ChartFormFactory.ActiveForm().DataSheet())
         End With
     End Sub
 

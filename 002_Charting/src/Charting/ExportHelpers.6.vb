@@ -358,7 +358,7 @@ Partial Module ExportHelpers
     ''' writes it: row field + 1, column = the variable number (both 1-based).
     ''' </summary>
     Public Function GetFieldValue(ByVal field As ImportSettings.VariableField, ByVal column As Integer) As Object
-        Return GetCellValue(AppContext.ChartFormFactory.ActiveForm.VariableSheet, field + 1, column)
+        Return GetCellValue(AppContext.ChartFormFactory.ActiveForm.VarInfoSheet, field + 1, column)
     End Function
 
     ''' <summary>The data kind of variable varNo (its ColumnSpan field, as ReadVarInfoField reads it).</summary>
@@ -468,7 +468,7 @@ Partial Module ExportHelpers
                             AppContext.ChartFormFactory.ActiveForm.GrdFrmLoadedFlag)
                     Else
                         SetCellValueSafe( _
-                            AppContext.ChartFormFactory.ActiveForm.VariableSheet, _
+                            AppContext.ChartFormFactory.ActiveForm.VarInfoSheet, _
                             field + 1, _
                             column, _
                             value)
@@ -476,7 +476,7 @@ Partial Module ExportHelpers
                 Case ImportSettings.VariableField.Header2 ' Variable Definitions
                     ' The definition is written to the grid before it is checked against the data.
                     SetCellValueSafe( _
-                        AppContext.ChartFormFactory.ActiveForm.VariableSheet, _
+                        AppContext.ChartFormFactory.ActiveForm.VarInfoSheet, _
                         field + 1, _
                         column, _
                         value)
@@ -539,7 +539,7 @@ Partial Module ExportHelpers
                     value = GetKindIndex(value)
 
                     SetCellValueSafe( _
-                        AppContext.ChartFormFactory.ActiveForm.VariableSheet, _
+                        AppContext.ChartFormFactory.ActiveForm.VarInfoSheet, _
                         field + 1, _
                         column, _
                         value)
@@ -557,7 +557,7 @@ Partial Module ExportHelpers
                 Case Else
                     ' all other grids
                     SetCellValueSafe( _
-                        AppContext.ChartFormFactory.ActiveForm.VariableSheet, _
+                        AppContext.ChartFormFactory.ActiveForm.VarInfoSheet, _
                         field + 1, _
                         column, _
                         value)

@@ -205,11 +205,11 @@ Partial Module ExportHelpers
 		Dim column, row, extraColumn, firstIndex, secondIndex As Integer
 		Dim columnCount, withCount, withoutCount As Integer
 		'
-		columnCount = AppContext.ActiveForm.ActiveForm().ActiveSheet().NonEmptyColumnCount
+		columnCount = AppContext.ActiveForm.ActiveForm().DataSheet().NonEmptyColumnCount
 		withCount = 0
 		withoutCount = 0
 		Dim NonEmptyRowCount As Integer
-		NonEmptyRowCount = AppContext.ActiveForm.ActiveForm().ActiveSheet().NonEmptyRowCount
+		NonEmptyRowCount = AppContext.ActiveForm.ActiveForm().DataSheet().NonEmptyRowCount
 		Dim ToRow As Integer
 		' Only the first 50 rows, or fewer on a shorter sheet, are scanned for cell values.
 		ToRow = MathHelper.Min(NonEmptyRowCount, 50)
@@ -225,7 +225,7 @@ Partial Module ExportHelpers
 		For column = 1 To columnCount
 			hasOr = False
 			For row = 1 To ToRow
-				If GetCellValue(AppContext.ActiveForm.ActiveForm().ActiveSheet(), row, column) IsNot Nothing Then
+				If GetCellValue(AppContext.ActiveForm.ActiveForm().DataSheet(), row, column) IsNot Nothing Then
 					hasOr = True
 					Exit For
 				End If
@@ -233,7 +233,7 @@ Partial Module ExportHelpers
 			If Not hasOr Then
 				' The row number from CInt is used as a Boolean, so any nonzero last filled row
 				' marks the column as multi-valued.
-				If CInt(FindLastFilledRow(AppContext.ActiveForm.ActiveForm().ActiveSheet(), column)) Then
+				If CInt(FindLastFilledRow(AppContext.ActiveForm.ActiveForm().DataSheet(), column)) Then
 					hasOr = True
 				End If
 			End If

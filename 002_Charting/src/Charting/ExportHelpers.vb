@@ -25,7 +25,7 @@ Partial Module ExportHelpers
             .SuspendAnimations = True
             ' Copies the skin of the active form's data grid so this grid looks the same. The
             ' active form is read here, so one must be open when this runs.
-            .Skin = AppContext.ChartFormFactory.ActiveForm().DataSpread().Skin
+            .Skin = AppContext.ChartFormFactory.ActiveForm().FpSpread1().Skin
         End With
 
 
@@ -139,7 +139,7 @@ Partial Module ExportHelpers
             ReadHeader(Header, f)
             ReadSavData(Data, f)
 
-            AppContext.ChartFormFactory.ActiveForm().DataSpread().SuspendLayout()
+            AppContext.ChartFormFactory.ActiveForm().FpSpread1().SuspendLayout()
 
             Current_Length = f.GetLength()
             Cursor.Current = Cursors.WaitCursor
@@ -157,7 +157,7 @@ Partial Module ExportHelpers
 
             ReadValueLabels(ValueLabels, f)
 
-            AppContext.ChartFormFactory.ActiveForm().DataSpread().SuspendLayout()
+            AppContext.ChartFormFactory.ActiveForm().FpSpread1().SuspendLayout()
 
             Current_Length = f.GetLength()
             Cursor.Current = Cursors.WaitCursor
@@ -174,18 +174,18 @@ Partial Module ExportHelpers
             ' Determine the max rows and columns of information
             SyncSheetSize(col, row, f, s_SuspendCalcService)
 
-            AppContext.ChartFormFactory.ActiveForm().DataSpread().SuspendLayout()
+            AppContext.ChartFormFactory.ActiveForm().FpSpread1().SuspendLayout()
             Cursor.Current = Cursors.WaitCursor
 
             ' col is passed here only after SyncSheetSize has run with it, so keep this order.
             ReadVariableInfos(VarInfo, col, f, s_SuspendCalcService)
 
-            AppContext.ChartFormFactory.ActiveForm().DataSpread().SuspendLayout()
+            AppContext.ChartFormFactory.ActiveForm().FpSpread1().SuspendLayout()
             Cursor.Current = Cursors.WaitCursor
 
             ReadCellValues(f, s_SuspendCalcService)
 
-            AppContext.ChartFormFactory.ActiveForm().DataSpread().SuspendLayout()
+            AppContext.ChartFormFactory.ActiveForm().FpSpread1().SuspendLayout()
 
             If Specific_Row = 3 Then
                 Exit Function

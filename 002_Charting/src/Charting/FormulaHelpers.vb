@@ -936,7 +936,7 @@ Restart:
                     ExportHelpers.ReadVarInfoField(ImportSettings.VariableField.Header2, frm.TransformTable.Items(rowIndex).VarCount, info)
                     AppContext.ChartFormFactory.ActiveForm().DataSheet().ClearRange(0, frm.TransformTable.Items(rowIndex).VarCount - 1, ExportHelpers.GetLastDataRow(), 1, True)
                     parser.LoadVariables(frm.TransformTable.Items(rowIndex).VarCount, info.Transform, 0, 0, errorCount, False, False)
-                    AppContext.ChartFormFactory.ActiveForm().DataSpread().ResumeLayout()
+                    AppContext.ChartFormFactory.ActiveForm().FpSpread1().ResumeLayout()
                     MarkSelection(False, frm.TransformTable.Items(rowIndex), True)
                 End If
             End If
@@ -987,7 +987,7 @@ Restart:
                     undoAction = New MultiRangeTransformUndoAction(varNumbers, count)
                     ' The undo action goes just before the last undo entry. Insert at Count - 1
                     ' needs the list to hold at least one entry.
-                    AppContext.ChartFormFactory.ActiveForm().DataSpread().UndoManager.UndoList.Insert(AppContext.ChartFormFactory.ActiveForm().DataSpread().UndoManager.UndoList.Count - 1, undoAction)
+                    AppContext.ChartFormFactory.ActiveForm().FpSpread1().UndoManager.UndoList.Insert(AppContext.ChartFormFactory.ActiveForm().FpSpread1().UndoManager.UndoList.Count - 1, undoAction)
                 End If
             End If
             Return count > 0
@@ -1129,7 +1129,7 @@ Restart:
                         parser = New ExpressionParser()
                         ExportHelpers.ReadVarInfoField(ImportSettings.VariableField.Header2, frm.TransformTable.Items(j).VarCount, info)
                         parser.LoadVariables(frm.TransformTable.Items(j).VarCount, info.Transform, FirstRow, LastRow, errorCount, False, False)
-                        AppContext.ChartFormFactory.ActiveForm().DataSpread().ResumeLayout()
+                        AppContext.ChartFormFactory.ActiveForm().FpSpread1().ResumeLayout()
                         MarkSelection(False, frm.TransformTable.Items(j), True)
                     End If
                 Next m

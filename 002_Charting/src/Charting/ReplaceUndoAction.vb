@@ -40,9 +40,9 @@ Friend NotInheritable Class ReplaceUndoAction
                     ' nothing to restore for it.
                     If Not mvarRanges(i) Is Nothing Then
 
-                        If dr.IsValidRange(AppContext.ChartFormFactory.ActiveForm().SheetView, False) Then
+                        If dr.IsValidRange(AppContext.ChartFormFactory.ActiveForm().DataSheet, False) Then
 
-                            mvarValue(i) = SheetExportHelpers.ExportRangeToCsv(AppContext.ChartFormFactory.ActiveForm().SheetView, mvarRanges(i), StringTable2.GetText(1239926) & CStr(dr.Column))
+                            mvarValue(i) = SheetExportHelpers.ExportRangeToCsv(AppContext.ChartFormFactory.ActiveForm().DataSheet, mvarRanges(i), StringTable2.GetText(1239926) & CStr(dr.Column))
                             ' An empty export fails the whole save rather than keeping a partial
                             ' snapshot.
                             If mvarValue(i) = "" Then
@@ -66,7 +66,7 @@ Friend NotInheritable Class ReplaceUndoAction
             ' selection comes from the old conditions.
             SheetExportHelpers.ImportFilterCondition(mvarNotInSelectionText)
 
-            SheetExportHelpers.ApplyFilterSelection(AppContext.ChartFormFactory.ActiveForm().SheetView, AppContext.ChartFormFactory.ActiveForm().Context.Filter, False)
+            SheetExportHelpers.ApplyFilterSelection(AppContext.ChartFormFactory.ActiveForm().DataSheet, AppContext.ChartFormFactory.ActiveForm().Context.Filter, False)
 
         End If
 
@@ -76,11 +76,11 @@ Friend NotInheritable Class ReplaceUndoAction
             For i = 1 To mvarCol
                 ' A range that no longer fits the sheet stops the restore at that column, and
                 ' columns already restored stay restored.
-                If mvarRanges(i).IsValidRange(AppContext.ChartFormFactory.ActiveForm().SheetView, False) Then
+                If mvarRanges(i).IsValidRange(AppContext.ChartFormFactory.ActiveForm().DataSheet, False) Then
                     If mvarValue(i) <> "" Then
                         ' The saved text is pasted back, then the block is added to the selection.
-                        SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().SheetView, mvarRanges(i), mvarValue(i), False)
-                        AppContext.ChartFormFactory.ActiveForm().SheetView.Models.Selection.AddSelection(mvarRanges(i).Row, mvarRanges(i).Column, mvarRanges(i).RowCount, mvarRanges(i).ColumnCount)
+                        SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().DataSheet, mvarRanges(i), mvarValue(i), False)
+                        AppContext.ChartFormFactory.ActiveForm().DataSheet.Models.Selection.AddSelection(mvarRanges(i).Row, mvarRanges(i).Column, mvarRanges(i).RowCount, mvarRanges(i).ColumnCount)
                     End If
                 Else
                     Return False
@@ -142,7 +142,7 @@ Friend NotInheritable Class ReplaceUndoAction
             ' Only a changed expression or bound value sets changed. A renamed VarName alone does
             ' not reapply the selection.
             If changed Then
-                SheetExportHelpers.ApplyFilterSelection(AppContext.ChartFormFactory.ActiveForm().SheetView, AppContext.ChartFormFactory.ActiveForm().Context.Filter, False)
+                SheetExportHelpers.ApplyFilterSelection(AppContext.ChartFormFactory.ActiveForm().DataSheet, AppContext.ChartFormFactory.ActiveForm().Context.Filter, False)
             End If
 
         End If
@@ -159,10 +159,10 @@ Friend NotInheritable Class ReplaceUndoAction
                                     ' The header text in sheet row 7 of the transformation column
                                     ' is rewritten with the new name and stored through
                                     ' ApplyCellChange.
-                                    text = CStr(ExportHelpers.GetCellValue(AppContext.ChartFormFactory.ActiveForm().SheetView, 7, .TransformTable.Columns(row).ColumnNumber))
+                                    text = CStr(ExportHelpers.GetCellValue(AppContext.ChartFormFactory.ActiveForm().DataSheet, 7, .TransformTable.Columns(row).ColumnNumber))
                                     Dim replaced As Boolean = ConditionChecker.ReplaceWholeWordReference(mvarOldVarName, mvarNewVarName, text)
                                     ExportHelpers.ApplyCellChange(text, ImportSettings.VariableField.Header2, .TransformTable.Columns(row).ColumnNumber)
-                                    AppContext.ChartFormFactory.ActiveForm().SheetView.Models.Selection.AddSelection(6, .TransformTable.Columns(row).ColumnNumber - 1, 1, 1)
+                                    AppContext.ChartFormFactory.ActiveForm().DataSheet.Models.Selection.AddSelection(6, .TransformTable.Columns(row).ColumnNumber - 1, 1, 1)
                                     ' Only the first matching value in a column triggers the
                                     ' header rewrite.
                                     Exit For

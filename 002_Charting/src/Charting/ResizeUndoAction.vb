@@ -46,7 +46,7 @@ Friend NotInheritable Class ResizeUndoAction
             ' Widths are set on both DataSheet and MirrorSheet so the two stay in step. Heights
             ' apply to DataSheet only.
             AppContext.ActiveForm.ActiveForm().DataSheet.SetColumnWidth(j, arrWidth(j))
-            AppContext.ActiveForm.ActiveForm().MirrorSheet().SetColumnWidth(j, arrWidth(j))
+            AppContext.ActiveForm.ActiveForm().VarInfoSheet().SetColumnWidth(j, arrWidth(j))
         Next
         For l As Integer = 0 To iRowCount
             AppContext.ActiveForm.ActiveForm().DataSheet.SetRowHeight(l, arrHeight(l))

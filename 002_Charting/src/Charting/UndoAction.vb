@@ -31,8 +31,8 @@ Namespace Charting
             m_bSaveStyle = True
             For delta As Integer = 0 To m_noOfRanges
                 For delta3 As Integer = 0 To m_cellRange(delta).ColumnCount - 1
-                    AppContext.ChartFormFactory.ActiveForm.ActiveSheet.Columns(m_cellRange(delta).Column + delta3).Font = m_font0
-                    AppContext.ChartFormFactory.ActiveForm.ActiveSheet.Columns(m_cellRange(delta).Column + delta3).ForeColor = m_foreColor0
+                    AppContext.ChartFormFactory.ActiveForm.DataSheet.Columns(m_cellRange(delta).Column + delta3).Font = m_font0
+                    AppContext.ChartFormFactory.ActiveForm.DataSheet.Columns(m_cellRange(delta).Column + delta3).ForeColor = m_foreColor0
                 Next
             Next
         End Sub
@@ -41,18 +41,18 @@ Namespace Charting
 
             If Not m_bSaveStyle Then
 
-                If (AppContext.ChartFormFactory.ActiveForm.ActiveSheet IsNot Nothing) Then
+                If (AppContext.ChartFormFactory.ActiveForm.DataSheet IsNot Nothing) Then
 
                     ' SelectionCount minus one is the last range index, so the loops below run
                     ' once per selected range.
-                    m_noOfRanges = AppContext.ChartFormFactory.ActiveForm.ActiveSheet.SelectionCount - 1
+                    m_noOfRanges = AppContext.ChartFormFactory.ActiveForm.DataSheet.SelectionCount - 1
                     ReDim m_cellRange(m_noOfRanges)
 
                     m_nFontCount = 0
 
                     For delta = 0 To m_noOfRanges
-                        m_cellRange(delta) = SpreadHelpers.GetSelection(AppContext.ChartFormFactory.ActiveForm.ActiveSheet, delta)
-                        SpreadHelpers.NormalizeCellRange(AppContext.ChartFormFactory.ActiveForm.ActiveSheet, m_cellRange(delta), False)
+                        m_cellRange(delta) = SpreadHelpers.GetSelection(AppContext.ChartFormFactory.ActiveForm.DataSheet, delta)
+                        SpreadHelpers.NormalizeCellRange(AppContext.ChartFormFactory.ActiveForm.DataSheet, m_cellRange(delta), False)
                         m_nFontCount = m_nFontCount + m_cellRange(delta).ColumnCount
                     Next
 
@@ -69,9 +69,9 @@ Namespace Charting
                             For delta3 As Integer = 0 To m_cellRange(delta).ColumnCount - 1
                                 m_nOldFontCount = m_nOldFontCount + 1
 
-                                If (AppContext.ChartFormFactory.ActiveForm.ActiveSheet.Columns(m_cellRange(delta).Column + delta3).Font IsNot Nothing) Then
-                                    m_Font(m_nOldFontCount) = AppContext.ChartFormFactory.ActiveForm.ActiveSheet.Columns(m_cellRange(delta).Column + delta3).Font
-                                    m_ForeColor(m_nOldFontCount) = AppContext.ChartFormFactory.ActiveForm.ActiveSheet.Columns(m_cellRange(delta).Column + delta3).ForeColor
+                                If (AppContext.ChartFormFactory.ActiveForm.DataSheet.Columns(m_cellRange(delta).Column + delta3).Font IsNot Nothing) Then
+                                    m_Font(m_nOldFontCount) = AppContext.ChartFormFactory.ActiveForm.DataSheet.Columns(m_cellRange(delta).Column + delta3).Font
+                                    m_ForeColor(m_nOldFontCount) = AppContext.ChartFormFactory.ActiveForm.DataSheet.Columns(m_cellRange(delta).Column + delta3).ForeColor
                                 Else
                                     ' Columns without their own font take the form's default
                                     ' style, so Undo always has a font to write back.
@@ -100,13 +100,13 @@ Namespace Charting
 
             ' The active cell moves to row 0 of the first saved range before the selection is
             ' rebuilt.
-            AppContext.ChartFormFactory.ActiveForm.ActiveSheet.SetActiveCell(0, m_cellRange(0).Column)
+            AppContext.ChartFormFactory.ActiveForm.DataSheet.SetActiveCell(0, m_cellRange(0).Column)
             ConditionChecker.EnsureActiveRowVisible()
 
-            AppContext.ChartFormFactory.ActiveForm.ActiveSheet.Models.Selection.ClearSelection()
+            AppContext.ChartFormFactory.ActiveForm.DataSheet.Models.Selection.ClearSelection()
             For delta3 As Integer = 0 To m_noOfRanges
                 ' A row of -1 with a row count of -1 selects whole columns.
-                AppContext.ChartFormFactory.ActiveForm.ActiveSheet.Models.Selection.AddSelection(-1, m_cellRange(delta3).Column, -1, m_cellRange(delta3).ColumnCount)
+                AppContext.ChartFormFactory.ActiveForm.DataSheet.Models.Selection.AddSelection(-1, m_cellRange(delta3).Column, -1, m_cellRange(delta3).ColumnCount)
             Next
 
             ' The counter must walk the ranges and columns in the same order as SaveUndoState so
@@ -115,15 +115,15 @@ Namespace Charting
 
             For delta As Integer = 0 To m_noOfRanges
 
-                If m_cellRange(delta).IsValidRange(AppContext.ChartFormFactory.ActiveForm.ActiveSheet, False) Then
+                If m_cellRange(delta).IsValidRange(AppContext.ChartFormFactory.ActiveForm.DataSheet, False) Then
                     For delta3 As Integer = 0 To m_cellRange(delta).ColumnCount - 1
                         m_nOldFontCount = m_nOldFontCount + 1
                         If (Not m_Font(m_nOldFontCount) Is Nothing) Then
-                            AppContext.ChartFormFactory.ActiveForm.ActiveSheet.Columns(m_cellRange(delta).Column + delta3).Font = m_Font(m_nOldFontCount)
-                            AppContext.ChartFormFactory.ActiveForm.ActiveSheet.Columns(m_cellRange(delta).Column + delta3).ForeColor = m_ForeColor(m_nOldFontCount)
+                            AppContext.ChartFormFactory.ActiveForm.DataSheet.Columns(m_cellRange(delta).Column + delta3).Font = m_Font(m_nOldFontCount)
+                            AppContext.ChartFormFactory.ActiveForm.DataSheet.Columns(m_cellRange(delta).Column + delta3).ForeColor = m_ForeColor(m_nOldFontCount)
                         Else
-                            AppContext.ChartFormFactory.ActiveForm.ActiveSheet.Columns(m_cellRange(delta).Column + delta3).Font = AppContext.ChartFormFactory.ActiveForm.DefaultStyle.Font
-                            AppContext.ChartFormFactory.ActiveForm.ActiveSheet.Columns(m_cellRange(delta).Column + delta3).ForeColor = AppContext.ChartFormFactory.ActiveForm.DefaultStyle.ForeColor
+                            AppContext.ChartFormFactory.ActiveForm.DataSheet.Columns(m_cellRange(delta).Column + delta3).Font = AppContext.ChartFormFactory.ActiveForm.DefaultStyle.Font
+                            AppContext.ChartFormFactory.ActiveForm.DataSheet.Columns(m_cellRange(delta).Column + delta3).ForeColor = AppContext.ChartFormFactory.ActiveForm.DefaultStyle.ForeColor
                         End If
                     Next
                 Else
@@ -158,8 +158,8 @@ Namespace Charting
 
             If m_bSaveStyle Then
 
-                m_activeCell = AppContext.ChartFormFactory.ActiveForm.ActiveSheet.ActiveCell
-                m_sheetView = AppContext.ChartFormFactory.ActiveForm.ActiveSheet
+                m_activeCell = AppContext.ChartFormFactory.ActiveForm.DataSheet.ActiveCell
+                m_sheetView = AppContext.ChartFormFactory.ActiveForm.DataSheet
 
             End If
 
@@ -170,12 +170,12 @@ Namespace Charting
         Public Overrides Function Undo(ByVal sender As Object) As Boolean
 
             'set active
-            AppContext.ChartFormFactory.ActiveForm.ActiveSheet.SetActiveCell(m_activeCell.Row.Index, m_activeCell.Column.Index)
-            AppContext.ChartFormFactory.ActiveForm.ActiveSheet.Models.Selection.ClearSelection()
-            AppContext.ChartFormFactory.ActiveForm.ActiveSheet.Models.Selection.AddSelection(m_deletedRange.Row, m_deletedRange.Column, m_deletedRange.RowCount, m_deletedRange.ColumnCount)
+            AppContext.ChartFormFactory.ActiveForm.DataSheet.SetActiveCell(m_activeCell.Row.Index, m_activeCell.Column.Index)
+            AppContext.ChartFormFactory.ActiveForm.DataSheet.Models.Selection.ClearSelection()
+            AppContext.ChartFormFactory.ActiveForm.DataSheet.Models.Selection.AddSelection(m_deletedRange.Row, m_deletedRange.Column, m_deletedRange.RowCount, m_deletedRange.ColumnCount)
 
             'delete got to delete
-            If (m_deletedRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm.ActiveSheet, False)) Then
+            If (m_deletedRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm.DataSheet, False)) Then
                 ' The sheet column is passed plus one, the same offset AddSpreadColumns and the
                 ' variable fields use in DeleteColumnsUndoAction.
                 AppContext.ChartFormFactory.ActiveForm.DeleteSpreadColumns(m_deletedRange.Column + 1, m_deletedRange.ColumnCount)
@@ -211,15 +211,15 @@ Namespace Charting
 
             If Not m_bSaveStyle Then
 
-                m_activeCell = AppContext.ChartFormFactory.ActiveForm.ActiveSheet.ActiveCell
+                m_activeCell = AppContext.ChartFormFactory.ActiveForm.DataSheet.ActiveCell
                 Dim delta As Integer
                 ' Only the first selected range is captured, and it replaces the range given to
                 ' the constructor.
-                m_deletedRange = SpreadHelpers.GetSelection(AppContext.ChartFormFactory.ActiveForm.ActiveSheet, 0)
-                SpreadHelpers.NormalizeCellRange(AppContext.ChartFormFactory.ActiveForm.ActiveSheet, m_deletedRange, False)
+                m_deletedRange = SpreadHelpers.GetSelection(AppContext.ChartFormFactory.ActiveForm.DataSheet, 0)
+                SpreadHelpers.NormalizeCellRange(AppContext.ChartFormFactory.ActiveForm.DataSheet, m_deletedRange, False)
 
                 ' Rows run from 0 to NonEmptyRowCount, so only rows that hold data are exported.
-                m_rangeTobeDeleted = New CellRange(0, m_deletedRange.Column, AppContext.ChartFormFactory.ActiveForm.ActiveSheet.NonEmptyRowCount, m_deletedRange.ColumnCount)
+                m_rangeTobeDeleted = New CellRange(0, m_deletedRange.Column, AppContext.ChartFormFactory.ActiveForm.DataSheet.NonEmptyRowCount, m_deletedRange.ColumnCount)
 
                 ' If criteria refer to these columns and the user answers No, returning False
                 ' cancels the delete.
@@ -229,9 +229,9 @@ Namespace Charting
 
                 If ((Not m_rangeTobeDeleted Is Nothing)) Then
 
-                    If (m_rangeTobeDeleted.IsValidRange(AppContext.ChartFormFactory.ActiveForm.ActiveSheet, False)) Then
+                    If (m_rangeTobeDeleted.IsValidRange(AppContext.ChartFormFactory.ActiveForm.DataSheet, False)) Then
 
-                        m_DataBase = SheetExportHelpers.ExportRangeToCsv(AppContext.ChartFormFactory.ActiveForm.ActiveSheet, m_rangeTobeDeleted, StringTable2.GetText(1235159))
+                        m_DataBase = SheetExportHelpers.ExportRangeToCsv(AppContext.ChartFormFactory.ActiveForm.DataSheet, m_rangeTobeDeleted, StringTable2.GetText(1235159))
                         ' An empty export is treated as a failed capture.
                         If m_DataBase = "" Then
                             Return False
@@ -246,9 +246,9 @@ Namespace Charting
                         ' Column + delta. For example, with Column = 3 and delta = 1, sheet column
                         ' 3 maps to variable 4.
                         For delta = 1 To m_rangeTobeDeleted.ColumnCount '** ColumnCount = 0 is a spacer col
-                            m_font0(delta) = AppContext.ChartFormFactory.ActiveForm.ActiveSheet.Columns(m_rangeTobeDeleted.Column + delta - 1).Font
-                            m_foreColor0(delta) = AppContext.ChartFormFactory.ActiveForm.ActiveSheet.Columns(m_rangeTobeDeleted.Column + delta - 1).ForeColor
-                            m_width(delta) = AppContext.ChartFormFactory.ActiveForm.ActiveSheet.GetColumnWidth(m_rangeTobeDeleted.Column + delta - 1)
+                            m_font0(delta) = AppContext.ChartFormFactory.ActiveForm.DataSheet.Columns(m_rangeTobeDeleted.Column + delta - 1).Font
+                            m_foreColor0(delta) = AppContext.ChartFormFactory.ActiveForm.DataSheet.Columns(m_rangeTobeDeleted.Column + delta - 1).ForeColor
+                            m_width(delta) = AppContext.ChartFormFactory.ActiveForm.DataSheet.GetColumnWidth(m_rangeTobeDeleted.Column + delta - 1)
                             ExportHelpers.ReadVarInfoField(ImportSettings.VariableField.All, m_deletedRange.Column + delta, m_type(delta))
 
                         Next
@@ -269,9 +269,9 @@ Namespace Charting
             ' Range refreshes are held off while columns, formats and data are put back, and
             ' turned on again only on success.
             AppContext.ChartFormFactory.ActiveForm.SkipRangeRefresh = True
-            AppContext.ChartFormFactory.ActiveForm.ActiveSheet.SetActiveCell(m_activeCell.Row.Index, m_activeCell.Column.Index)
-            AppContext.ChartFormFactory.ActiveForm.ActiveSheet.Models.Selection.ClearSelection()
-            AppContext.ChartFormFactory.ActiveForm.ActiveSheet.Models.Selection.AddSelection(m_deletedRange.Row, m_deletedRange.Column, m_deletedRange.RowCount, m_deletedRange.ColumnCount)
+            AppContext.ChartFormFactory.ActiveForm.DataSheet.SetActiveCell(m_activeCell.Row.Index, m_activeCell.Column.Index)
+            AppContext.ChartFormFactory.ActiveForm.DataSheet.Models.Selection.ClearSelection()
+            AppContext.ChartFormFactory.ActiveForm.DataSheet.Models.Selection.AddSelection(m_deletedRange.Row, m_deletedRange.Column, m_deletedRange.RowCount, m_deletedRange.ColumnCount)
 
             Dim m_bTemp As Boolean = AppContext.ChartFormFactory.ActiveForm.GrdFrmLoadedFlag
             ' Columns must exist before their variable settings, formats and widths are written,
@@ -285,19 +285,19 @@ Namespace Charting
                 ' The same saved variable info is written to both the All field and the Filter2
                 ' field.
                 ExportHelpers.WriteVariableField(ImportSettings.VariableField.Filter2, m_rangeTobeDeleted.Column + delta, m_type(delta))
-                AppContext.ChartFormFactory.ActiveForm.ActiveSheet.Columns(m_rangeTobeDeleted.Column + delta - 1).Font = m_font0(delta)
-                AppContext.ChartFormFactory.ActiveForm.ActiveSheet.Columns(m_rangeTobeDeleted.Column + delta - 1).ForeColor = m_foreColor0(delta)
-                AppContext.ChartFormFactory.ActiveForm.ActiveSheet.SetColumnWidth(m_rangeTobeDeleted.Column + delta - 1, m_width(delta))
+                AppContext.ChartFormFactory.ActiveForm.DataSheet.Columns(m_rangeTobeDeleted.Column + delta - 1).Font = m_font0(delta)
+                AppContext.ChartFormFactory.ActiveForm.DataSheet.Columns(m_rangeTobeDeleted.Column + delta - 1).ForeColor = m_foreColor0(delta)
+                AppContext.ChartFormFactory.ActiveForm.DataSheet.SetColumnWidth(m_rangeTobeDeleted.Column + delta - 1, m_width(delta))
                 ' The breaks sheet gets the same width so both sheets stay aligned.
                 AppContext.ChartFormFactory.ActiveForm.BreaksSheet.SetColumnWidth(m_rangeTobeDeleted.Column + delta - 1, m_width(delta))
                 ExportHelpers.ApplyColumnCellType(m_rangeTobeDeleted.Column + delta)
 
             Next
 
-            If (m_rangeTobeDeleted.IsValidRange(AppContext.ChartFormFactory.ActiveForm.ActiveSheet, False)) Then
+            If (m_rangeTobeDeleted.IsValidRange(AppContext.ChartFormFactory.ActiveForm.DataSheet, False)) Then
                 If m_DataBase <> "" Then
                     ' Data is restored last, after the inserted columns have their cell types.
-                    SheetExportHelpers.RestoreData(AppContext.ChartFormFactory.ActiveForm.ActiveSheet, m_rangeTobeDeleted, m_DataBase, False)
+                    SheetExportHelpers.RestoreData(AppContext.ChartFormFactory.ActiveForm.DataSheet, m_rangeTobeDeleted, m_DataBase, False)
                 End If
             Else
                 Return False

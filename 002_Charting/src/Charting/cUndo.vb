@@ -218,14 +218,14 @@ Friend NotInheritable Class MultiRangeUndoAction
                 ' A missing range becomes one column starting at row 0 and spanning
                 ' NonEmptyRowCount rows. ColumnIndices is one-based, so ColumnIndices(i) = 3 with
                 ' 120 filled rows gives Row 0, Column 2, RowCount 120, ColumnCount 1.
-                _ranges(i) = New FarPoint.Win.Spread.Model.CellRange(0, ColumnIndices(i) - 1, AppContext.ChartFormFactory.ActiveForm().s_SpdRep().NonEmptyRowCount, 1)
+                _ranges(i) = New FarPoint.Win.Spread.Model.CellRange(0, ColumnIndices(i) - 1, AppContext.ChartFormFactory.ActiveForm().DataSheet().NonEmptyRowCount, 1)
             End If
 
             If _ranges(i) IsNot Nothing Then
-                If _ranges(i).IsValidRange(AppContext.ChartFormFactory.ActiveForm().s_SpdRep(), False) Then
+                If _ranges(i).IsValidRange(AppContext.ChartFormFactory.ActiveForm().DataSheet(), False) Then
                     ' The range number is appended to the text passed to the export, so each range
                     ' gets a different one.
-                    saOldT(i) = SheetExportHelpers.ExportRangeToCsv(AppContext.ChartFormFactory.ActiveForm().s_SpdRep(), _ranges(i), StringTable2.GetText(1234918) & i)
+                    saOldT(i) = SheetExportHelpers.ExportRangeToCsv(AppContext.ChartFormFactory.ActiveForm().DataSheet(), _ranges(i), StringTable2.GetText(1234918) & i)
                     If saOldT(i) = "" Then
                         'Undo操作取り消し指示（これがないとUndo/Redoリストから削除されない）
                         Return False
@@ -252,12 +252,12 @@ Friend NotInheritable Class MultiRangeUndoAction
         Call FormulaHelpers.SelectByIndices(SelectedCount, SelectedIndices)
 
         'カレントセルの設定
-        AppContext.ChartFormFactory.ActiveForm().s_SpdRep().SetActiveCell(_ranges(1).Row, _ranges(1).Column)
+        AppContext.ChartFormFactory.ActiveForm().DataSheet().SetActiveCell(_ranges(1).Row, _ranges(1).Column)
         ' The top-left cell of the first range becomes active and is scrolled into view.
         ConditionChecker.EnsureActiveRowVisible()
 
         'セル選択をクリアして、複数ブロックに適用できるようにする
-        AppContext.ChartFormFactory.ActiveForm().s_SpdRep().Models.Selection.ClearSelection()
+        AppContext.ChartFormFactory.ActiveForm().DataSheet().Models.Selection.ClearSelection()
         Dim i As Integer
         For i = 1 To _rangeCount
             Dim o_Rng As CellRange = _ranges(i)
@@ -265,17 +265,17 @@ Friend NotInheritable Class MultiRangeUndoAction
             ' Empty ranges are left out of the selection but still go through the restore loop
             ' below.
             If o_Rng.RowCount > 0 And o_Rng.ColumnCount > 0 Then
-                AppContext.ChartFormFactory.ActiveForm().s_SpdRep().Models.Selection.AddSelection(o_Rng.Row, o_Rng.Column, o_Rng.RowCount, o_Rng.ColumnCount)
+                AppContext.ChartFormFactory.ActiveForm().DataSheet().Models.Selection.AddSelection(o_Rng.Row, o_Rng.Column, o_Rng.RowCount, o_Rng.ColumnCount)
             End If
             o_Rng = Nothing
         Next
 
         'セルの再設定
         For i = 1 To _rangeCount
-            If _ranges(i).IsValidRange(AppContext.ChartFormFactory.ActiveForm().s_SpdRep(), False) Then
+            If _ranges(i).IsValidRange(AppContext.ChartFormFactory.ActiveForm().DataSheet(), False) Then
                 'セルの値を設定
                 If saOldT(i) <> "" Then
-                    Call SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().s_SpdRep(), _ranges(i), saOldT(i), True)
+                    Call SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().DataSheet(), _ranges(i), saOldT(i), True)
                 End If
             Else
                 Return False
@@ -341,18 +341,18 @@ Friend NotInheritable Class MultiRangeTransformUndoAction
         AppContext.ChartFormFactory.ActiveForm().s_FlgNotSet = True
 
         'カレントセルの設定
-        AppContext.ChartFormFactory.ActiveForm().s_SpdRep().SetActiveCell(_ranges(1).Row, _ranges(1).Column)
+        AppContext.ChartFormFactory.ActiveForm().DataSheet().SetActiveCell(_ranges(1).Row, _ranges(1).Column)
         ConditionChecker.EnsureActiveRowVisible()
 
         'セル選択をクリアして、複数ブロックに適用できるようにする
-        AppContext.ChartFormFactory.ActiveForm().s_SpdRep().Models.Selection.ClearSelection()
+        AppContext.ChartFormFactory.ActiveForm().DataSheet().Models.Selection.ClearSelection()
         Dim i As Integer
         Dim iCol As Integer
         For i = 1 To _rangeCount
             Dim o_Rng As CellRange = _ranges(i)
 
             If o_Rng.RowCount > 0 And o_Rng.ColumnCount > 0 Then
-                AppContext.ChartFormFactory.ActiveForm().s_SpdRep().Models.Selection.AddSelection(o_Rng.Row, o_Rng.Column, o_Rng.RowCount, o_Rng.ColumnCount)
+                AppContext.ChartFormFactory.ActiveForm().DataSheet().Models.Selection.AddSelection(o_Rng.Row, o_Rng.Column, o_Rng.RowCount, o_Rng.ColumnCount)
             End If
             o_Rng = Nothing
         Next
@@ -390,8 +390,8 @@ Friend NotInheritable Class MultiRangeTransformUndoAction
         Dim i As Integer
         For i = 1 To _rangeCount
             If _ranges(i) IsNot Nothing Then
-                If _ranges(i).IsValidRange(AppContext.ChartFormFactory.ActiveForm().s_SpdRep(), False) Then
-                    saOldT(i) = SheetExportHelpers.ExportRangeToCsv(AppContext.ChartFormFactory.ActiveForm().s_SpdRep(), _ranges(i), StringTable2.GetText(1235047) & i)
+                If _ranges(i).IsValidRange(AppContext.ChartFormFactory.ActiveForm().DataSheet(), False) Then
+                    saOldT(i) = SheetExportHelpers.ExportRangeToCsv(AppContext.ChartFormFactory.ActiveForm().DataSheet(), _ranges(i), StringTable2.GetText(1235047) & i)
                     If saOldT(i) = "" Then
                         'Undo操作取り消し指示（これがないとUndo/Redoリストから削除されない）
                         Return False
@@ -418,27 +418,27 @@ Friend NotInheritable Class MultiRangeTransformUndoAction
         AppContext.ChartFormFactory.ActiveForm().s_FlgNotSet = True
 
         'カレントセルの設定
-        AppContext.ChartFormFactory.ActiveForm().s_SpdRep().SetActiveCell(_ranges(1).Row, _ranges(1).Column)
+        AppContext.ChartFormFactory.ActiveForm().DataSheet().SetActiveCell(_ranges(1).Row, _ranges(1).Column)
         ConditionChecker.EnsureActiveRowVisible()
 
         'セル選択をクリアして、複数ブロックに適用できるようにする
-        AppContext.ChartFormFactory.ActiveForm().s_SpdRep().Models.Selection.ClearSelection()
+        AppContext.ChartFormFactory.ActiveForm().DataSheet().Models.Selection.ClearSelection()
         Dim i As Integer
         For i = 1 To _rangeCount
             Dim o_Rng As CellRange = _ranges(i)
 
             If o_Rng.RowCount > 0 And o_Rng.ColumnCount > 0 Then
-                AppContext.ChartFormFactory.ActiveForm().s_SpdRep().Models.Selection.AddSelection(o_Rng.Row, o_Rng.Column, o_Rng.RowCount, o_Rng.ColumnCount)
+                AppContext.ChartFormFactory.ActiveForm().DataSheet().Models.Selection.AddSelection(o_Rng.Row, o_Rng.Column, o_Rng.RowCount, o_Rng.ColumnCount)
             End If
             o_Rng = Nothing
         Next
 
         'セルの再設定
         For i = 1 To _rangeCount
-            If _ranges(i).IsValidRange(AppContext.ChartFormFactory.ActiveForm().s_SpdRep(), False) Then
+            If _ranges(i).IsValidRange(AppContext.ChartFormFactory.ActiveForm().DataSheet(), False) Then
                 'セルの値を設定
                 If saOldT(i) <> "" Then
-                    Call SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().s_SpdRep(), _ranges(i), saOldT(i), True)
+                    Call SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().DataSheet(), _ranges(i), saOldT(i), True)
                 End If
             Else
                 Return False
