@@ -326,6 +326,15 @@ Partial Public NotInheritable Class GridForm
         Me.TabPanel = New RENLEVO1.PanelNC()
         Me.TXT_DatasetName = New RENLEVO1.LabelNC()
         Me.StatusLabel = New RENLEVO1.LabelNC()
+        Me.SelectionButton = New RENLEVO1.ButtonOrange()
+        Me.WarningButton = New RENLEVO1.ButtonOrange()
+        Me.FilterButton = New RENLEVO1.ButtonOrange()
+        Me.EditFilterButton = New RENLEVO1.ButtonOrange()
+        Me.FilterCheckBox = New System.Windows.Forms.CheckBox()
+        Me.FilterIndicator = New RENLEVO1.LabelNC()
+        Me.ErrorLabel = New RENLEVO1.LabelNC()
+        Me.FilterMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.ClearFilterMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.TabLabel = New RENLEVO1.LabelNC()
         Me.PASSReadyButton = New RENLEVO1.ButtonOrange()
         Me.Button_PanelToggle = New RENLEVO1.ButtonNC()
@@ -481,7 +490,7 @@ Partial Public NotInheritable Class GridForm
         '
         'Menu_Data
         '
-        Me.Menu_Data.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_Data_Arrange, Me.Menu_Data_Fill, Me.Menu_Data_Font, Me.Menu_Data_Range, Me.Menu_Data_Sort, Me.Menu_Data_Transformations, Me.Menu_Data_Transpose, Me.Menu_Data_VariableInfo, Me.Menu_Data_VariableList, Me.Menu_Data_Variable_Info, Me.Menu_Data_Variables_CalcAtOpening, Me.Option_CalcAtOpening})
+        Me.Menu_Data.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_Data_Arrange, Me.Menu_Data_Fill, Me.Menu_Data_Font, Me.Menu_Data_Range, Me.Menu_Data_Sort, Me.Menu_Data_Transformations, Me.Menu_Data_Transpose, Me.Menu_Data_VariableInfo, Me.Menu_Data_VariableList, Me.Menu_Data_Variable_Info, Me.Menu_Data_Variables_CalcAtOpening, Me.Option_CalcAtOpening, Me.FilterMenuItem, Me.ClearFilterMenuItem})
         Me.Menu_Data.Name = "Menu_Data"
         Me.Menu_Data.Size = New System.Drawing.Size(47, 20)
         Me.Menu_Data.Text = "&Data"
@@ -1917,6 +1926,8 @@ Partial Public NotInheritable Class GridForm
         Me.ToolbarPanel.Controls.Add(Me.PlusMinusSplitPanel)
         Me.ToolbarPanel.Controls.Add(Me.EqTroubleShFreeToolbar)
         Me.ToolbarPanel.Controls.Add(Me.PanelCut1_Delete_End)
+        Me.ToolbarPanel.Controls.Add(Me.SelectionButton)
+        Me.ToolbarPanel.Controls.Add(Me.WarningButton)
         Me.ToolbarPanel.Dock = System.Windows.Forms.DockStyle.Top
         Me.ToolbarPanel.Location = New System.Drawing.Point(0, 0)
         Me.ToolbarPanel.Name = "ToolbarPanel"
@@ -2535,6 +2546,11 @@ Partial Public NotInheritable Class GridForm
         Me.PnlS0.Controls.Add(Me.EnhancedCodeToolTipLabelRowRef)
         Me.PnlS0.Controls.Add(Me.EnhancedCodeToolTipLabelDraggingRowCol)
         Me.PnlS0.Controls.Add(Me.StatusLabel)
+        Me.PnlS0.Controls.Add(Me.FilterButton)
+        Me.PnlS0.Controls.Add(Me.EditFilterButton)
+        Me.PnlS0.Controls.Add(Me.FilterCheckBox)
+        Me.PnlS0.Controls.Add(Me.FilterIndicator)
+        Me.PnlS0.Controls.Add(Me.ErrorLabel)
         Me.PnlS0.Dock = System.Windows.Forms.DockStyle.Left
         Me.PnlS0.Location = New System.Drawing.Point(0, 0)
         Me.PnlS0.Name = "PnlS0"
@@ -2586,6 +2602,72 @@ Partial Public NotInheritable Class GridForm
         Me.EnhancedCodeToolTipLabelDraggingRowCol.Size = New System.Drawing.Size(75, 32)
         Me.EnhancedCodeToolTipLabelDraggingRowCol.TabIndex = 2
         Me.EnhancedCodeToolTipLabelDraggingRowCol.Text = ""
+        '
+        'SelectionButton
+        '
+        Me.SelectionButton.Dock = System.Windows.Forms.DockStyle.Right
+        Me.SelectionButton.Name = "SelectionButton"
+        Me.SelectionButton.Size = New System.Drawing.Size(90, 32)
+        Me.SelectionButton.TabIndex = 10
+        Me.SelectionButton.Visible = False
+        '
+        'WarningButton
+        '
+        Me.WarningButton.Dock = System.Windows.Forms.DockStyle.Right
+        Me.WarningButton.Name = "WarningButton"
+        Me.WarningButton.Size = New System.Drawing.Size(90, 32)
+        Me.WarningButton.TabIndex = 11
+        Me.WarningButton.Visible = False
+        Me.WarningButton.ForeColor = System.Drawing.Color.Red
+        '
+        'FilterButton
+        '
+        Me.FilterButton.Dock = System.Windows.Forms.DockStyle.Right
+        Me.FilterButton.Name = "FilterButton"
+        Me.FilterButton.Size = New System.Drawing.Size(160, 32)
+        Me.FilterButton.TabIndex = 4
+        '
+        'EditFilterButton
+        '
+        Me.EditFilterButton.Dock = System.Windows.Forms.DockStyle.Right
+        Me.EditFilterButton.Name = "EditFilterButton"
+        Me.EditFilterButton.Size = New System.Drawing.Size(60, 32)
+        Me.EditFilterButton.TabIndex = 5
+        Me.EditFilterButton.Enabled = False
+        '
+        'FilterCheckBox
+        '
+        Me.FilterCheckBox.Dock = System.Windows.Forms.DockStyle.Right
+        Me.FilterCheckBox.Name = "FilterCheckBox"
+        Me.FilterCheckBox.Size = New System.Drawing.Size(20, 32)
+        Me.FilterCheckBox.TabIndex = 6
+        '
+        'FilterIndicator
+        '
+        Me.FilterIndicator.Dock = System.Windows.Forms.DockStyle.Right
+        Me.FilterIndicator.Name = "FilterIndicator"
+        Me.FilterIndicator.Size = New System.Drawing.Size(20, 32)
+        Me.FilterIndicator.TabIndex = 7
+        Me.FilterIndicator.Visible = False
+        Me.FilterIndicator.BackColor = System.Drawing.Color.Orange
+        '
+        'ErrorLabel
+        '
+        Me.ErrorLabel.Dock = System.Windows.Forms.DockStyle.Right
+        Me.ErrorLabel.Name = "ErrorLabel"
+        Me.ErrorLabel.Size = New System.Drawing.Size(10, 32)
+        Me.ErrorLabel.TabIndex = 8
+        Me.ErrorLabel.ForeColor = System.Drawing.Color.Red
+        Me.ErrorLabel.Visible = False
+        '
+        'FilterMenuItem
+        '
+        Me.FilterMenuItem.Name = "FilterMenuItem"
+        '
+        'ClearFilterMenuItem
+        '
+        Me.ClearFilterMenuItem.Name = "ClearFilterMenuItem"
+        Me.ClearFilterMenuItem.Enabled = False
         '
         'StatusLabel
         '
@@ -2959,6 +3041,15 @@ Partial Public NotInheritable Class GridForm
     Friend WithEvents TLPanel0 As RENLEVO1.PanelNC
     Friend WithEvents TXT_DatasetName As RENLEVO1.LabelNC
     Friend WithEvents StatusLabel As RENLEVO1.LabelNC
+    Friend WithEvents SelectionButton As RENLEVO1.ButtonOrange
+    Friend WithEvents WarningButton As RENLEVO1.ButtonOrange
+    Friend WithEvents FilterButton As RENLEVO1.ButtonOrange
+    Friend WithEvents EditFilterButton As RENLEVO1.ButtonOrange
+    Friend WithEvents FilterCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents FilterIndicator As RENLEVO1.LabelNC
+    Friend WithEvents ErrorLabel As RENLEVO1.LabelNC
+    Friend WithEvents FilterMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ClearFilterMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents TabLabel As RENLEVO1.LabelNC
     Friend WithEvents TabPanel As RENLEVO1.PanelNC
     Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip

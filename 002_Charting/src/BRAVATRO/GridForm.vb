@@ -205,7 +205,7 @@ Partial Public NotInheritable Class GridForm
 	End Sub
 
 	' ---- the variable information panel
-	Private Sub ShowVarInfo()
+	Friend Sub ShowVarInfo()
 		SetVarInfoShowing(True)
 	End Sub
 

@@ -22,7 +22,7 @@ Namespace Charting
 
         ' Methods
         Friend Sub New(ByVal theType As ImportSettings.VariableField, ByVal col As Integer, ByVal type As ImportSettings.VarInfoType)
-            Me.spreadsheet = AppContext.ChartFormFactory.ActiveForm().GetSecondarySheet()
+            Me.spreadsheet = AppContext.ChartFormFactory.ActiveForm().VarInfoSheet
             Dim Cr1(0) As CellRange
             Dim Cr2(0) As CellRange
             Me.cr = Cr1

@@ -73,17 +73,17 @@ Namespace Charting
             Dim COLVAR_HEADER As ImportSettings.FocusTarget
             ' On the main sheet, variable info is shown and the Primary view is left before
             ' deleting. Each sheet maps to its own focus target.
-            If Me.spreadsheet Is AppContext.ChartFormFactory.ActiveForm().GetMainSheet() Then
+            If Me.spreadsheet Is AppContext.ChartFormFactory.ActiveForm().DataSheet Then
                 If Not AppContext.ChartFormFactory.ActiveForm().VarInfoShowingFlag Then
                     AppContext.ChartFormFactory.ActiveForm().ShowVarInfo()
                 End If
-                If AppContext.ChartFormFactory.ActiveForm().CurrentViewMode = ImportSettings.ViewMode2.Primary Then
-                    AppContext.ChartFormFactory.ActiveForm().SetViewMode(ImportSettings.ViewMode2.Hidden)
+                If AppContext.ChartFormFactory.ActiveForm().ViewMode = ImportSettings.ViewMode2.Primary Then
+                    AppContext.ChartFormFactory.ActiveForm().SwitchSheet(ImportSettings.ViewMode2.Hidden)
                 End If
                 COLVAR_HEADER = ImportSettings.FocusTarget.MainSheet
-            ElseIf Me.spreadsheet Is AppContext.ChartFormFactory.ActiveForm().GetSecondarySheet() Then
+            ElseIf Me.spreadsheet Is AppContext.ChartFormFactory.ActiveForm().VarInfoSheet Then
                 COLVAR_HEADER = ImportSettings.FocusTarget.SecondarySheet
-            ElseIf Me.spreadsheet Is AppContext.ChartFormFactory.ActiveForm().GetPreviewSheet() Then
+            ElseIf Me.spreadsheet Is AppContext.ChartFormFactory.ActiveForm().PreviewSheetView Then
                 COLVAR_HEADER = ImportSettings.FocusTarget.PreviewSheet
             End If
 

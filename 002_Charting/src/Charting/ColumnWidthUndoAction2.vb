@@ -16,7 +16,7 @@ Partial Friend NotInheritable Class ColumnWidthUndoAction2
     ''' <summary>Fits the column whose edge was double-clicked (or the selected columns holding it) on the data sheet.</summary>
     Friend Sub New(ByVal column As Integer)
         ColumnIndex = column
-        Sheet = AppContext.ChartFormFactory.ActiveForm.MainSheetView
+        Sheet = AppContext.ChartFormFactory.ActiveForm.DataSheet
     End Sub
 
     ''' <summary>Gives the saved columns their fitted widths.</summary>
@@ -171,7 +171,7 @@ Partial Friend NotInheritable Class ColumnWidthUndoAction2
 
         ' Sheets are matched by reference. A sheet matching none of the three views leaves lMsgId
         ' at its default value.
-        If Sheet Is (AppContext.ChartFormFactory.ActiveForm.MainSheetView) Then
+        If Sheet Is (AppContext.ChartFormFactory.ActiveForm.DataSheet) Then
 
             If AppContext.ChartFormFactory.ActiveForm.VarInfoShowingFlag = False Then
                 AppContext.ChartFormFactory.ActiveForm.ShowVarInfo()
@@ -182,7 +182,7 @@ Partial Friend NotInheritable Class ColumnWidthUndoAction2
             End If
 
             lMsgId = ImportSettings.FocusTarget.MainSheet
-        ElseIf Sheet Is (AppContext.ChartFormFactory.ActiveForm.SecondarySheetView) Then
+        ElseIf Sheet Is (AppContext.ChartFormFactory.ActiveForm.VarInfoSheet) Then
             lMsgId = ImportSettings.FocusTarget.SecondarySheet
         ElseIf Sheet Is (AppContext.ChartFormFactory.ActiveForm.PreviewSheetView) Then
             lMsgId = ImportSettings.FocusTarget.PreviewSheet

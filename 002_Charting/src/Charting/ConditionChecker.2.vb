@@ -132,7 +132,7 @@ Restart:
                         If .FiltersChanged Or .RowsChanged Then
                             ' The action goes just ahead of the current last entry, so that entry
                             ' stays last. It is added only when filters or rows changed.
-                            AppContext.ActiveForm.ActiveForm().GetUndoState().UndoManager.UndoList.Insert(AppContext.ActiveForm.ActiveForm().GetUndoState().UndoManager.UndoList.Count - 1, action)
+                            AppContext.ActiveForm.ActiveForm().FpSpread1.UndoManager.UndoList.Insert(AppContext.ActiveForm.ActiveForm().FpSpread1.UndoManager.UndoList.Count - 1, action)
                         End If
                     End With
                 End If

@@ -309,7 +309,7 @@ Partial Module ExportHelpers
             End If
         Next column
         sheet = Nothing
-        Dim summarySheet As FarPoint.Win.Spread.SheetView = AppContext.ChartFormFactory.ActiveForm.SummarySheet
+        Dim summarySheet As FarPoint.Win.Spread.SheetView = AppContext.ChartFormFactory.ActiveForm.VarInfoSheetVertical
         ' Files of version 1.0 store 7 summary column widths (0 to 6); later files store 9 (0 to
         ' 8).
         If AppContext.ChartFormFactory.ActiveForm.CurrentFile.Header.FileVersion = 1.0# Then
@@ -343,7 +343,7 @@ Partial Module ExportHelpers
             Next extraIndex
         End If
         sheet = Nothing
-        Dim summarySheet As FarPoint.Win.Spread.SheetView = AppContext.ChartFormFactory.ActiveForm.SummarySheet
+        Dim summarySheet As FarPoint.Win.Spread.SheetView = AppContext.ChartFormFactory.ActiveForm.VarInfoSheetVertical
         ' Always writes 9 summary widths, the layout read for versions other than 1.0.
         For statColumn = 0 To 8
             file.Write(CSng(DpiScaler.UnscaleByDpi(CDbl(summarySheet.Columns(statColumn).Width))))

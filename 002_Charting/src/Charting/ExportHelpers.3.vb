@@ -17,7 +17,7 @@ Partial Module ExportHelpers
         Dim RowNbr() As Integer
 
         Dim ExportSheet As FarPoint.Win.Spread.SheetView
-        ExportSheet = AppContext.ChartFormFactory.ActiveForm().GetActiveSheet()
+        ExportSheet = AppContext.ChartFormFactory.ActiveForm().DataSheet
 
         LastRowNbr = ExportSheet.NonEmptyRowCount - 1
 

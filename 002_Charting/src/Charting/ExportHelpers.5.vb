@@ -217,10 +217,10 @@ Partial Module ExportHelpers
             translated = AppContext.ChartFormFactory.HeaderFooterHelper().TranslateHeaderFootertoCB(.Footer)
             If translated = StringTable2.GetText(63822) Then .Footer = StringTable2.GetText(1232616) & .Footer
             ' Every occurrence is replaced, case-sensitively, with document name parts 6 and 0.
-            .Header = Replace(.Header, StringTable2.GetText(1232621), AppContext.ChartFormFactory.ActiveForm().DocumentInfo.Name(6), 1, -1, CompareMethod.Binary)
-            .Header = Replace(.Header, StringTable2.GetText(1232630), AppContext.ChartFormFactory.ActiveForm().DocumentInfo.Name(0), 1, -1, CompareMethod.Binary)
-            .Footer = Replace(.Footer, StringTable2.GetText(1232621), AppContext.ChartFormFactory.ActiveForm().DocumentInfo.Name(6), 1, -1, CompareMethod.Binary)
-            .Footer = Replace(.Footer, StringTable2.GetText(1232630), AppContext.ChartFormFactory.ActiveForm().DocumentInfo.Name(0), 1, -1, CompareMethod.Binary)
+            .Header = Replace(.Header, StringTable2.GetText(1232621), AppContext.ChartFormFactory.ActiveForm().CurrentFile.Name(6), 1, -1, CompareMethod.Binary)
+            .Header = Replace(.Header, StringTable2.GetText(1232630), AppContext.ChartFormFactory.ActiveForm().CurrentFile.Name(0), 1, -1, CompareMethod.Binary)
+            .Footer = Replace(.Footer, StringTable2.GetText(1232621), AppContext.ChartFormFactory.ActiveForm().CurrentFile.Name(6), 1, -1, CompareMethod.Binary)
+            .Footer = Replace(.Footer, StringTable2.GetText(1232630), AppContext.ChartFormFactory.ActiveForm().CurrentFile.Name(0), 1, -1, CompareMethod.Binary)
             If .PrintType = FarPoint.Win.Spread.PrintType.CellRange Then
                 ' -1 at either end means unset. Both ends are then reset to cover the non-empty
                 ' rows, so an empty sheet gives RowEnd -1.

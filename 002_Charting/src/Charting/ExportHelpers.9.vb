@@ -544,9 +544,9 @@ Partial Friend Module ExportHelpers
     Public Function GetActiveIndex() As Integer
         If Charting.AppContext.ActiveForm.ActiveForm().ActivePane = ImportSettings.EditTarget.Presentation Then
             If Charting.AppContext.ActiveForm.ActiveForm().ViewMode = ImportSettings.ViewMode2.Primary Then
-                GetActiveIndex = Charting.AppContext.ActiveForm.ActiveForm().GetInputSheet().ActiveColumnIndex + 1
+                GetActiveIndex = Charting.AppContext.ActiveForm.ActiveForm().DataSheet.ActiveColumnIndex + 1
             Else
-                GetActiveIndex = Charting.AppContext.ActiveForm.ActiveForm().GetOutputSheet().ActiveRowIndex + 1
+                GetActiveIndex = Charting.AppContext.ActiveForm.ActiveForm().VarInfoSheetVertical.ActiveRowIndex + 1
             End If
         Else
             GetActiveIndex = Charting.AppContext.ActiveForm.ActiveForm().DataSheet.ActiveColumnIndex + 1

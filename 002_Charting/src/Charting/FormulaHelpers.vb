@@ -857,8 +857,8 @@ Restart:
 
             ' The info column sheet and info row sheet hold the same data transposed: row 6 in one
             ' is column 6 in the other. Both get the same color.
-            AppContext.ChartFormFactory.ActiveForm().VarInfoColumnSheet().Cells(6, Selection.VarCount - 1).ForeColor = foreColor
-            AppContext.ChartFormFactory.ActiveForm().VarInfoRowSheet().Cells(Selection.VarCount - 1, 6).ForeColor = foreColor
+            AppContext.ChartFormFactory.ActiveForm().VarInfoSheet.Cells(6, Selection.VarCount - 1).ForeColor = foreColor
+            AppContext.ChartFormFactory.ActiveForm().VarInfoSheetVertical.Cells(Selection.VarCount - 1, 6).ForeColor = foreColor
             AppContext.ChartFormFactory.ActiveForm().DataSheet().ColumnHeader.Columns(Selection.VarCount - 1).ForeColor = headerColor
             ' backColor still Nothing (Color.Empty) means no background was chosen, so the column
             ' goes back to the sheet default.
@@ -1441,7 +1441,7 @@ Restart:
 
             Dim wasSelected As Boolean
             Dim g As Integer
-            Dim button As RENLEVO1.ButtonOrange = AppContext.ChartFormFactory.ActiveForm().RecalcButton()
+            Dim button As RENLEVO1.ButtonOrange = AppContext.ChartFormFactory.ActiveForm().Button_Data_RecalcAll
             wasSelected = button.IsSelected
             If Selected Then
                 button.IsSelected = True
@@ -1489,10 +1489,10 @@ Restart:
                 End If
             End If
             If frm.TransformTable.HasValid Then
-                AppContext.ChartFormFactory.ActiveForm().RecalcButton().Enabled = Not frm.TransformTable.ManualRecalc
+                AppContext.ChartFormFactory.ActiveForm().Button_Data_RecalcAll.Enabled = Not frm.TransformTable.ManualRecalc
                 AppContext.ChartFormFactory.ActiveForm().Menu_Data_Transformations_RecalcAll.Enabled = Not frm.TransformTable.ManualRecalc
             Else
-                AppContext.ChartFormFactory.ActiveForm().RecalcButton().Enabled = False
+                AppContext.ChartFormFactory.ActiveForm().Button_Data_RecalcAll.Enabled = False
                 AppContext.ChartFormFactory.ActiveForm().Menu_Data_Transformations_RecalcAll.Enabled = False
             End If
         End Sub

@@ -138,8 +138,7 @@ Namespace Charting
                         ' columns 2-3 (width 2) and 5-6 (width 2). Locked state is read from the
                         ' active sheet of the active form, not from any sheet tied to the ranges.
                         For column As Integer = startColumn To endColumn
-                            If (AppContext.ChartFormFactory.ActiveForm().
-                                GetActiveSheet().Columns(column).Locked) Then
+                            If (AppContext.ChartFormFactory.ActiveForm().DataSheet.Columns(column).Locked) Then
                                 hasLocked = True
                                 ' A locked column at the current start, including one right after
                                 ' another locked column, only moves the start past it, so no

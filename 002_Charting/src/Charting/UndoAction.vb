@@ -75,8 +75,8 @@ Namespace Charting
                                 Else
                                     ' Columns without their own font take the form's default
                                     ' style, so Undo always has a font to write back.
-                                    m_Font(m_nOldFontCount) = AppContext.ChartFormFactory.ActiveForm.DefaultStyle.Font
-                                    m_ForeColor(m_nOldFontCount) = AppContext.ChartFormFactory.ActiveForm.DefaultStyle.ForeColor
+                                    m_Font(m_nOldFontCount) = AppContext.ChartFormFactory.ActiveForm.DataSheet.DefaultStyle.Font
+                                    m_ForeColor(m_nOldFontCount) = AppContext.ChartFormFactory.ActiveForm.DataSheet.DefaultStyle.ForeColor
                                 End If
 
                                 ' Capture fails if neither the column nor the default style has a
@@ -122,8 +122,8 @@ Namespace Charting
                             AppContext.ChartFormFactory.ActiveForm.DataSheet.Columns(m_cellRange(delta).Column + delta3).Font = m_Font(m_nOldFontCount)
                             AppContext.ChartFormFactory.ActiveForm.DataSheet.Columns(m_cellRange(delta).Column + delta3).ForeColor = m_ForeColor(m_nOldFontCount)
                         Else
-                            AppContext.ChartFormFactory.ActiveForm.DataSheet.Columns(m_cellRange(delta).Column + delta3).Font = AppContext.ChartFormFactory.ActiveForm.DefaultStyle.Font
-                            AppContext.ChartFormFactory.ActiveForm.DataSheet.Columns(m_cellRange(delta).Column + delta3).ForeColor = AppContext.ChartFormFactory.ActiveForm.DefaultStyle.ForeColor
+                            AppContext.ChartFormFactory.ActiveForm.DataSheet.Columns(m_cellRange(delta).Column + delta3).Font = AppContext.ChartFormFactory.ActiveForm.DataSheet.DefaultStyle.Font
+                            AppContext.ChartFormFactory.ActiveForm.DataSheet.Columns(m_cellRange(delta).Column + delta3).ForeColor = AppContext.ChartFormFactory.ActiveForm.DataSheet.DefaultStyle.ForeColor
                         End If
                     Next
                 Else
@@ -289,7 +289,7 @@ Namespace Charting
                 AppContext.ChartFormFactory.ActiveForm.DataSheet.Columns(m_rangeTobeDeleted.Column + delta - 1).ForeColor = m_foreColor0(delta)
                 AppContext.ChartFormFactory.ActiveForm.DataSheet.SetColumnWidth(m_rangeTobeDeleted.Column + delta - 1, m_width(delta))
                 ' The breaks sheet gets the same width so both sheets stay aligned.
-                AppContext.ChartFormFactory.ActiveForm.BreaksSheet.SetColumnWidth(m_rangeTobeDeleted.Column + delta - 1, m_width(delta))
+                AppContext.ChartFormFactory.ActiveForm.VarInfoSheet.SetColumnWidth(m_rangeTobeDeleted.Column + delta - 1, m_width(delta))
                 ExportHelpers.ApplyColumnCellType(m_rangeTobeDeleted.Column + delta)
 
             Next
