@@ -8,12 +8,8 @@ Partial Public NotInheritable Class GridForm
     Friend IsLoadingFile As Boolean
     ''' <summary>True while recorded commands are being run.</summary>
     Friend IsRunningScript As Boolean
-    ''' <summary>True while an undo action puts the sheet back.</summary>
-    Friend IsRestoring As Boolean
-    ''' <summary>True while an undo or redo runs.</summary>
+    ''' <summary>True while an undo or redo puts cells back, so the edit handlers leave them alone.</summary>
     Friend IsUndoing As Boolean
-    ''' <summary>Set by a multi-range undo while it writes cells, so the edit handlers leave them alone.</summary>
-    Friend s_FlgNotSet As Boolean
 
     ''' <summary>The window takes input again (True) or refuses it (False).</summary>
     Private Sub SetDialogActive(ByVal Active As Boolean)

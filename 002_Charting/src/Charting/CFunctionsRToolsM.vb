@@ -11,7 +11,7 @@ Imports System.Windows.Forms.Application
 
 
 Namespace Charting
-    Module SheetExportHelpers
+    Partial Module SheetExportHelpers
 
         '---------------------- Program Code Comments ----------------------------------------
         'Filename:   CFunctionsRToolsM.vb
@@ -109,7 +109,7 @@ Namespace Charting
                 clsWrToDskR.WriteNumber(iCount)
                 Dim o As FarPoint.Win.Spread.SheetView
 
-                o = AppContext.ChartFormFactory.ActiveForm().GetSheetView()
+                o = AppContext.ChartFormFactory.ActiveForm().DataSheet
                 For i As Integer = 1 To iCount
                     clsWrToDskR.WriteNumber(oCells(i).erow)
                     clsWrToDskR.WriteNumber(oCells(i).ecol)
@@ -196,11 +196,11 @@ Namespace Charting
                     ' ExportFilterRows writes.
                     Dim iRowCount As Integer = clsWrToDskR.ReadInteger()
 
-                    AppContext.ChartFormFactory.ActiveForm().GetSpreadControl().SuspendLayout()
+                    AppContext.ChartFormFactory.ActiveForm().FpSpread1.SuspendLayout()
                     Dim o As FarPoint.Win.Spread.SheetView
                     Dim iRowIndex As Integer
                     Dim iColumnIndex As Integer
-                    o = AppContext.ChartFormFactory.ActiveForm().GetSheetView()
+                    o = AppContext.ChartFormFactory.ActiveForm().DataSheet
 
                     For i As Integer = 1 To iRowCount
                         iRowIndex = clsWrToDskR.ReadInteger()
@@ -209,7 +209,7 @@ Namespace Charting
                         ' The target cell is cleared at its zero-based position before the value
                         ' is read into it, so no earlier content or formatting survives.
                         o.ClearRange(iRowIndex - 1, iColumnIndex - 1, 1, 1, True)
-                        ExportHelpers.ReadVariantToCell(clsWrToDskR, iRowIndex, iColumnIndex, AppContext.ChartFormFactory.ActiveForm().GetSheetView())
+                        ExportHelpers.ReadVariantToCell(clsWrToDskR, iRowIndex, iColumnIndex, AppContext.ChartFormFactory.ActiveForm().DataSheet)
                     Next
                     o = Nothing
                 End If
@@ -220,7 +220,7 @@ Namespace Charting
                 ' Finally closes the file and resumes layout after every path, including a missing
                 ' file and a failed read, so SuspendLayout is never left unmatched.
                 lGood = clsWrToDskR.Close()
-                AppContext.ChartFormFactory.ActiveForm().GetSpreadControl().ResumeLayout()
+                AppContext.ChartFormFactory.ActiveForm().FpSpread1.ResumeLayout()
             End Try
         End Sub
 
@@ -241,10 +241,10 @@ Namespace Charting
             Dim iRowIndx As Integer
 
             Dim v As FarPoint.Win.Spread.SheetView
-            v = AppContext.ChartFormFactory.ActiveForm().GetSheetView()
+            v = AppContext.ChartFormFactory.ActiveForm().DataSheet
 
             For iColIndx = iFirstCol To iLastCol
-                If Not AppContext.ChartFormFactory.ActiveForm().GetSheetView().Columns(iColIndx - 1).Locked Or bIgnoreLocked Then
+                If Not AppContext.ChartFormFactory.ActiveForm().DataSheet.Columns(iColIndx - 1).Locked Or bIgnoreLocked Then
                     ' The test is on the last row, not on the row count, so rows 199990 to 200010
                     ' are cleared one cell at a time even though that is only 21 rows. Indices
                     ' here are 1-based and are shifted by one for ClearRange.
@@ -499,7 +499,7 @@ Namespace Charting
 
             ' Events are suppressed while selection and cell contents are restored, and turned
             ' back on at the end.
-            AppContext.ChartFormFactory.ActiveForm().SuppressEvents = True
+            AppContext.ChartFormFactory.ActiveForm().IsUndoing = True
 
             ' The active cell and selection are restored before the data, so the import runs
             ' against the saved selection.
@@ -517,7 +517,7 @@ Namespace Charting
                         ' In Visual Basic a Nothing string equals "", so ranges that got no file
                         ' in SaveUndoState are skipped here rather than failing.
                         If _savedFiles(iFormat) <> "" Then
-                            SheetExportHelpers.ImportCsvToRange(_sheet, _savedRanges(iFormat), _savedFiles(iFormat), False)
+                            SheetExportHelpers.ImportRangeFromCsv(_sheet, _savedRanges(iFormat), _savedFiles(iFormat), False)
                         End If
                     Else
                         Return False
@@ -537,7 +537,7 @@ Namespace Charting
                     End With
                 Next iRange
             End If
-            AppContext.ChartFormFactory.ActiveForm().SuppressEvents = False
+            AppContext.ChartFormFactory.ActiveForm().IsUndoing = False
             Return True
 
         End Function

@@ -17,7 +17,7 @@ Friend NotInheritable Class CellTextUndoAction
 
     Protected Overrides Function SaveUndoState() As Boolean
         If alreadySaved Then Return True
-        AppContext.ChartFormFactory.Current.EnsureRowCount(snapshot.RequiredRows, 1000)
+        AppContext.ChartFormFactory.ActiveForm().EnsureRowCount(snapshot.RequiredRows, 1000)
 
         ' Both arrays are 1-based to match snapshot.Columns, and element 0 stays unused.
         ReDim savedTexts(snapshot.ColumnCount)
@@ -30,8 +30,8 @@ Friend NotInheritable Class CellTextUndoAction
                 ranges(index) = New CellRange(snapshot.FirstRow - 1, snapshot.Columns(index) - 1, snapshot.RowCount, 1)
             End If
             If Not ranges(index) Is Nothing Then
-                If ranges(index).IsValidRange(AppContext.ChartFormFactory.Current.DataSheet, False) Then
-                    savedTexts(index) = SheetExportHelpers.ExportRangeToCsv(AppContext.ChartFormFactory.Current.DataSheet, ranges(index), StringTable2.GetText(1237902) & index)
+                If ranges(index).IsValidRange(AppContext.ChartFormFactory.ActiveForm().DataSheet, False) Then
+                    savedTexts(index) = SheetExportHelpers.ExportRangeToCsv(AppContext.ChartFormFactory.ActiveForm().DataSheet, ranges(index), StringTable2.GetText(1237902) & index)
                     ' An empty export for any single column makes the whole save fail.
                     If savedTexts(index) = "" Then
                         Return False
@@ -45,22 +45,22 @@ Friend NotInheritable Class CellTextUndoAction
     End Function
 
     Public Overrides Function Undo(ByVal sender As Object) As Boolean
-        AppContext.ChartFormFactory.Current.IsUndoing = True
+        AppContext.ChartFormFactory.ActiveForm().IsUndoing = True
         ' Relies on SaveUndoState having filled ranges(1), so ColumnCount must be at least 1.
-        AppContext.ChartFormFactory.Current.DataSheet.SetActiveCell(ranges(1).Row, ranges(1).Column)
+        AppContext.ChartFormFactory.ActiveForm().DataSheet.SetActiveCell(ranges(1).Row, ranges(1).Column)
         ConditionChecker.EnsureActiveRowVisible()
-        AppContext.ChartFormFactory.Current.DataSheet.Models.Selection.ClearSelection()
+        AppContext.ChartFormFactory.ActiveForm().DataSheet.Models.Selection.ClearSelection()
 
         For index As Integer = 1 To snapshot.ColumnCount
             With ranges(index)
-                If .RowCount > 0 And .ColumnCount > 0 Then AppContext.ChartFormFactory.Current.DataSheet.Models.Selection.AddSelection(.Row, .Column, .RowCount, .ColumnCount)
+                If .RowCount > 0 And .ColumnCount > 0 Then AppContext.ChartFormFactory.ActiveForm().DataSheet.Models.Selection.AddSelection(.Row, .Column, .RowCount, .ColumnCount)
             End With
         Next
 
         For index As Integer = 1 To snapshot.ColumnCount
-            If ranges(index).IsValidRange(AppContext.ChartFormFactory.Current.DataSheet, False) Then
+            If ranges(index).IsValidRange(AppContext.ChartFormFactory.ActiveForm().DataSheet, False) Then
                 If savedTexts(index) <> "" Then
-                    SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.Current.DataSheet, ranges(index), savedTexts(index), True)
+                    SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().DataSheet, ranges(index), savedTexts(index), True)
                 End If
             Else
                 Return False
@@ -74,7 +74,7 @@ Friend NotInheritable Class CellTextUndoAction
             End With
         Next
 
-        AppContext.ChartFormFactory.Current.IsUndoing = False
+        AppContext.ChartFormFactory.ActiveForm().IsUndoing = False
         Return True
     End Function
 End Class

@@ -123,7 +123,7 @@ Friend NotInheritable Class CellTextUndoAction2
 
             ' The text is written back before the recheck, so TryCommitRow sees the restored
             ' values.
-            SheetExportHelpers.RestoreRangeFromText(AppContext.ChartFormFactory.ActiveForm.PreviewSheetView, mRange, mSavedText, False)
+            SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm.PreviewSheetView, mRange, mSavedText, False)
 
             Dim lRetVal As Boolean = ConditionChecker.TryCommitRow(range.Row + 1, range.Row + range.RowCount, range.Column + 1, range.Column + range.ColumnCount, False, True)
 

@@ -112,7 +112,7 @@ Friend NotInheritable Class ClipboardUndoAction2
     Public Overrides Function Undo(ByVal sender As Object) As Boolean
         ' This is set before any sheet change, so the clear and the imports below all run with
         ' IsRestoring True.
-        AppContext.ChartFormFactory.ActiveForm().IsRestoring = True
+        AppContext.ChartFormFactory.ActiveForm().IsUndoing = True
         ' The active cell moves to the top-left of the pasted area and is scrolled into view
         ' before the selection changes.
         AppContext.ChartFormFactory.ActiveForm().DataSheet().SetActiveCell(dataRange.Row, dataRange.Column)
@@ -158,7 +158,7 @@ Friend NotInheritable Class ClipboardUndoAction2
 
         If (dataRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().DataSheet, False)) Then
             If dataText <> "" Then
-                SheetExportHelpers.ImportCsvToRange(AppContext.ChartFormFactory.ActiveForm().DataSheet(), dataRange, dataText, True)
+                SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().DataSheet(), dataRange, dataText, True)
             End If
 
         Else
@@ -179,7 +179,7 @@ Friend NotInheritable Class ClipboardUndoAction2
                 If namesText <> "" Then
                     ' The names row is restored with the same range it was saved from, so the
                     ' columns line up with the data.
-                    SheetExportHelpers.ImportCsvToRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet(), namesRange, namesText, True)
+                    SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet(), namesRange, namesText, True)
                 End If
             Else
                 Return False
@@ -190,7 +190,7 @@ Friend NotInheritable Class ClipboardUndoAction2
         If (snapshot.IncludeFormats) Then
             If (formatsRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, False)) Then
                 If formatsText <> "" Then
-                    SheetExportHelpers.ImportCsvToRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet(), formatsRange, formatsText, True)
+                    SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet(), formatsRange, formatsText, True)
                 End If
             Else
                 Return False
@@ -198,7 +198,7 @@ Friend NotInheritable Class ClipboardUndoAction2
 
         End If
 
-        AppContext.ChartFormFactory.ActiveForm().IsRestoring = False
+        AppContext.ChartFormFactory.ActiveForm().IsUndoing = False
         Return True
     End Function
 
@@ -305,7 +305,7 @@ Friend NotInheritable Class ClipboardRestoreUndoAction
     Public Overrides Function Undo(ByVal sender As Object) As Boolean
         ' This is set before any sheet change, so the clear and the imports run with IsRestoring
         ' True.
-        AppContext.ChartFormFactory.ActiveForm().IsRestoring = True
+        AppContext.ChartFormFactory.ActiveForm().IsUndoing = True
         AppContext.ChartFormFactory.ActiveForm().DataSheet().SetActiveCell(dataRange.Row, dataRange.Column)
         ConditionChecker.EnsureActiveRowVisible()
 
@@ -347,7 +347,7 @@ Friend NotInheritable Class ClipboardRestoreUndoAction
 
         If (dataRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().DataSheet, False)) Then
             If dataText <> "" Then
-                SheetExportHelpers.ImportCsvToRange(AppContext.ChartFormFactory.ActiveForm().DataSheet(), dataRange, dataText, True)
+                SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().DataSheet(), dataRange, dataText, True)
             End If
 
         Else
@@ -365,7 +365,7 @@ Friend NotInheritable Class ClipboardRestoreUndoAction
         If (clipboardSnapshot.IncludeNames) Then
             If (namesRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, False)) Then
                 If namesText <> "" Then
-                    SheetExportHelpers.ImportCsvToRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet(), namesRange, namesText, True)
+                    SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet(), namesRange, namesText, True)
                 End If
             Else
                 Return False
@@ -376,7 +376,7 @@ Friend NotInheritable Class ClipboardRestoreUndoAction
         If (clipboardSnapshot.IncludeFormats) Then
             If (formatsRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, False)) Then
                 If formatsText <> "" Then
-                    SheetExportHelpers.ImportCsvToRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet(), formatsRange, formatsText, True)
+                    SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet(), formatsRange, formatsText, True)
                 End If
             Else
                 Return False
@@ -384,7 +384,7 @@ Friend NotInheritable Class ClipboardRestoreUndoAction
 
         End If
 
-        AppContext.ChartFormFactory.ActiveForm().IsRestoring = False
+        AppContext.ChartFormFactory.ActiveForm().IsUndoing = False
         Return True
     End Function
 

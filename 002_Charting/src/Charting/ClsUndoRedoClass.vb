@@ -76,7 +76,7 @@ Friend NotInheritable Class PasteUndoAction : Inherits UndoAction
         savesel_celLRange = PasteRange
 
         'unselect the cells and reset selection
-        My.Forms.ActiveForm.IsUndoing = True
+        My.Forms.GridForm.IsUndoing = True
 
         sel_SheetView.SetActiveCell(actcell.Row.Index, actcell.Column.Index)
         sel_SheetView.Models.Selection.ClearSelection()
@@ -89,7 +89,7 @@ Friend NotInheritable Class PasteUndoAction : Inherits UndoAction
 
             If mstrData <> "" Then
                 ' Writes the saved text back over the same range that the paste replaced.
-                SheetExportHelpers.PasteRangeFromText(sel_SheetView, PasteRange, mstrData, False)
+                SheetExportHelpers.ImportRangeFromCsv(sel_SheetView, PasteRange, mstrData, False)
             End If
         Else
             Return False
@@ -101,7 +101,7 @@ Friend NotInheritable Class PasteUndoAction : Inherits UndoAction
             Dim cellEnd As Boolean = ConditionChecker.TryCommitRow(savesel_celLRange.Row + 1, savesel_celLRange.Row + savesel_celLRange.RowCount, savesel_celLRange.Column + 1, savesel_celLRange.Column + savesel_celLRange.ColumnCount, False, True)
         End If
 
-        My.Forms.ActiveForm.IsUndoing = False
+        My.Forms.GridForm.IsUndoing = False
         Return True
     End Function
     ''' <summary>
@@ -114,7 +114,7 @@ Friend NotInheritable Class PasteUndoAction : Inherits UndoAction
         ' Layout is suspended only for flagged runs. Because the Catch below swallows errors,
         ' ResumeLayout still runs when a write fails.
         If Suspend_SetActiveCell = True Then
-            My.Forms.ActiveForm.FpSpread1().SuspendLayout()
+            My.Forms.GridForm.FpSpread1().SuspendLayout()
         End If
 
         Dim co As Integer
@@ -190,7 +190,7 @@ Friend NotInheritable Class PasteUndoAction : Inherits UndoAction
         End Try
 
         If Suspend_SetActiveCell = True Then
-            My.Forms.ActiveForm.FpSpread1().ResumeLayout()
+            My.Forms.GridForm.FpSpread1().ResumeLayout()
         End If
     End Sub
 
@@ -245,27 +245,27 @@ Friend NotInheritable Class PasteUndoAction : Inherits UndoAction
                 ClipRowCount = TotalClipColumns
                 ClipColumnCount = TotalClipRows
             End If
-            If sel_SheetView Is My.Forms.ActiveForm.X_Data_View() Then
+            If sel_SheetView Is My.Forms.GridForm.DataSheet Then
                 ' On the X view, the sheet is extended so the pasted block fits.
-                My.Forms.ActiveForm.MoveAnchorTo(SourceRange.Row + ClipRowCount, 100)
-                My.Forms.ActiveForm.MoveLeadTo(SourceRange.Column + ClipColumnCount, 10)
-            ElseIf sel_SheetView Is My.Forms.ActiveForm.Y_Data_View() Then
+                My.Forms.GridForm.EnsureRowCount(SourceRange.Row + ClipRowCount, 100)
+                My.Forms.GridForm.EnsureColumnCount(SourceRange.Column + ClipColumnCount, 10)
+            ElseIf sel_SheetView Is My.Forms.GridForm.VarInfoSheet Then
                 ' The Y view allows the pasted rows to reach row 10 at most.
                 If SourceRange.Row + ClipRowCount > 10 Then
                     Dim msgResult As DialogResult = MessageBox.Show(StringTable2.GetText(1236864), StringTable2.GetText(1236833), MessageBoxButtons.OK)
                     Suspend_SetActiveCell = True
                     Exit Sub
                 Else
-                    My.Forms.ActiveForm.MoveLeadTo(SourceRange.Column + ClipColumnCount, 10)
+                    My.Forms.GridForm.EnsureColumnCount(SourceRange.Column + ClipColumnCount, 10)
                 End If
-            ElseIf sel_SheetView Is My.Forms.ActiveForm.Z_Data_View() Then
+            ElseIf sel_SheetView Is My.Forms.GridForm.VarInfoSheetVertical Then
                 ' The Z view allows the pasted columns to reach column 10 at most.
                 If SourceRange.Column + ClipColumnCount > 10 Then
                     Dim msgResult As DialogResult = MessageBox.Show(StringTable2.GetText(1236864), StringTable2.GetText(1236833), MessageBoxButtons.OK)
                     Suspend_SetActiveCell = True
                     Exit Sub
                 Else
-                    My.Forms.ActiveForm.MoveLeadTo(SourceRange.Row + ClipRowCount, 10)
+                    My.Forms.GridForm.EnsureColumnCount(SourceRange.Row + ClipRowCount, 10)
                 End If
             End If
 
@@ -288,7 +288,7 @@ Friend NotInheritable Class PasteUndoAction : Inherits UndoAction
 
             PasteRange = New CellRange(SourceRange.Row, SourceRange.Column, TotalPasteRows, TotalPasteColumns)
 
-            If sel_SheetView Is My.Forms.ActiveForm.X_Data_View() Then
+            If sel_SheetView Is My.Forms.GridForm.DataSheet Then
                 ' On the X view, a paste that touches blank columns is refused.
                 If FormulaHelpers.IsBlank(PasteRange.Column + 1, PasteRange.ColumnCount) = True Then
                     Dim msgResult As DialogResult = MessageBox.Show(StringTable2.GetText(1237030), StringTable2.GetText(1236833), MessageBoxButtons.OK)
@@ -320,7 +320,7 @@ Friend NotInheritable Class CellValueUndoAction : Inherits UndoAction
     End Sub
 
     Public Overrides Sub PerformAction(ByVal sender As Object)
-        ExportHelpers.SetCellValueSafe(My.Forms.ActiveForm.X_Data_View(), obsIndex, ColIndex, newCellContents)
+        ExportHelpers.SetCellValueSafe(My.Forms.GridForm.DataSheet, obsIndex, ColIndex, newCellContents)
     End Sub
     ''' <summary>
     ''' Records the cell's value before it changes. A blank column, or any exception, produces a
@@ -337,7 +337,7 @@ Friend NotInheritable Class CellValueUndoAction : Inherits UndoAction
                     Dim msgResult As DialogResult = MessageBox.Show(msgText, StringTable2.GetText(299358), MessageBoxButtons.OK)
                     Return False
                 End If
-                cellContents = ExportHelpers.GetCellValue(My.Forms.ActiveForm.X_Data_View(), obsIndex, ColIndex)
+                cellContents = ExportHelpers.GetCellValue(My.Forms.GridForm.DataSheet, obsIndex, ColIndex)
             End If
 
             Return True
@@ -349,9 +349,9 @@ Friend NotInheritable Class CellValueUndoAction : Inherits UndoAction
     Public Overrides Function Undo(ByVal sender As Object) As Boolean
         Try
             ' SetActiveCell is zero-based here, while obsIndex and ColIndex are one higher.
-            My.Forms.ActiveForm.X_Data_View().SetActiveCell(obsIndex - 1, ColIndex - 1)
-            My.Forms.ActiveForm.X_Data_View().Models.Selection.ClearSelection()
-            ExportHelpers.SetCellValueSafe(My.Forms.ActiveForm.X_Data_View(), obsIndex, ColIndex, cellContents)
+            My.Forms.GridForm.DataSheet.SetActiveCell(obsIndex - 1, ColIndex - 1)
+            My.Forms.GridForm.DataSheet.Models.Selection.ClearSelection()
+            ExportHelpers.SetCellValueSafe(My.Forms.GridForm.DataSheet, obsIndex, ColIndex, cellContents)
 
             Return True
         Catch ex As Exception
@@ -383,7 +383,7 @@ Friend NotInheritable Class SelectionUndoAction2 : Inherits UndoAction
 
     Public Overrides Sub PerformAction(ByVal sender As Object)
         For i As Integer = 1 To snapshotCount
-            ExportHelpers.SetCellValueSafe(My.Forms.ActiveForm.X_Data_View(), cellSnapshots(i).erow, cellSnapshots(i).ecol, cellSnapshots(i).Rep)
+            ExportHelpers.SetCellValueSafe(My.Forms.GridForm.DataSheet, cellSnapshots(i).erow, cellSnapshots(i).ecol, cellSnapshots(i).Rep)
         Next
     End Sub
 
@@ -392,9 +392,9 @@ Friend NotInheritable Class SelectionUndoAction2 : Inherits UndoAction
     ''' </summary>
     Public Overrides Function Undo(ByVal sender As Object) As Boolean
         Try
-            My.Forms.ActiveForm.X_Data_View().SetActiveCell(selCellRange.Row, selCellRange.Column)
-            My.Forms.ActiveForm.X_Data_View().Models.Selection.ClearSelection()
-            My.Forms.ActiveForm.X_Data_View().AddSelection(selCellRange.Row, selCellRange.Column, selCellRange.RowCount, selCellRange.ColumnCount)
+            My.Forms.GridForm.DataSheet.SetActiveCell(selCellRange.Row, selCellRange.Column)
+            My.Forms.GridForm.DataSheet.Models.Selection.ClearSelection()
+            My.Forms.GridForm.DataSheet.AddSelection(selCellRange.Row, selCellRange.Column, selCellRange.RowCount, selCellRange.ColumnCount)
             Call SheetExportHelpers.ImportSheetFile(clipText)
             Return True
         Catch ex As Exception

@@ -22,16 +22,16 @@ Friend NotInheritable Class RowHeaderUndoAction
     Protected Overrides Function SaveUndoState() As Boolean
         If alreadySaved Then Return True
 
-        AppContext.ChartFormFactory.Current.EnsureRowCount(snapshot.RowCount, 1000)
+        AppContext.ChartFormFactory.ActiveForm().EnsureRowCount(snapshot.RowCount, 1000)
         ' This is the last 1-based column of the block: FirstColumn 3 with ColumnCount 4 gives
         ' column 6.
-        AppContext.ChartFormFactory.Current.EnsureColumnCount(snapshot.FirstColumn + snapshot.ColumnCount - 1, 10)
+        AppContext.ChartFormFactory.ActiveForm().EnsureColumnCount(snapshot.FirstColumn + snapshot.ColumnCount - 1, 10)
 
         If newRange Is Nothing Then
             ' This is the block after the change, starting at row 0. Only its size is used later,
             ' to clear and commit.
             newRange = New CellRange(0, snapshot.FirstColumn - 1, snapshot.RowCount, snapshot.ColumnCount)
-            If newRange.IsValidRange(AppContext.ChartFormFactory.Current.DataSheet, False) = False Then
+            If newRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().DataSheet, False) = False Then
                 Return False
             End If
         End If
@@ -44,8 +44,8 @@ Friend NotInheritable Class RowHeaderUndoAction
 
         End If
         If Not oldRange Is Nothing Then
-            If oldRange.IsValidRange(AppContext.ChartFormFactory.Current.DataSheet, False) Then
-                dataText = SheetExportHelpers.ExportRangeToCsv(AppContext.ChartFormFactory.Current.DataSheet, oldRange, StringTable2.GetText(1238399))
+            If oldRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().DataSheet, False) Then
+                dataText = SheetExportHelpers.ExportRangeToCsv(AppContext.ChartFormFactory.ActiveForm().DataSheet, oldRange, StringTable2.GetText(1238399))
                 If dataText = "" Then
                     Return False
                 End If
@@ -61,8 +61,8 @@ Friend NotInheritable Class RowHeaderUndoAction
                 headerRange = New CellRange(0, snapshot.FirstColumn - 1, 1, snapshot.ColumnCount)
             End If
             If Not headerRange Is Nothing Then
-                If headerRange.IsValidRange(AppContext.ChartFormFactory.Current.HeaderSheet, False) Then
-                    headerText = SheetExportHelpers.ExportRangeToCsv(AppContext.ChartFormFactory.Current.HeaderSheet, headerRange, StringTable2.GetText(1238410))
+                If headerRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, False) Then
+                    headerText = SheetExportHelpers.ExportRangeToCsv(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, headerRange, StringTable2.GetText(1238410))
                     If headerText = "" Then
                         Return False
                     End If
@@ -77,8 +77,8 @@ Friend NotInheritable Class RowHeaderUndoAction
                 labelRange = New CellRange(7, snapshot.FirstColumn - 1, 1, snapshot.ColumnCount)
             End If
             If Not labelRange Is Nothing Then
-                If labelRange.IsValidRange(AppContext.ChartFormFactory.Current.HeaderSheet, False) Then
-                    labelText = SheetExportHelpers.ExportRangeToCsv(AppContext.ChartFormFactory.Current.HeaderSheet, labelRange, StringTable2.GetText(1238429))
+                If labelRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, False) Then
+                    labelText = SheetExportHelpers.ExportRangeToCsv(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, labelRange, StringTable2.GetText(1238429))
                     If labelText = "" Then
                         Return False
                     End If
@@ -91,26 +91,26 @@ Friend NotInheritable Class RowHeaderUndoAction
     End Function
 
     Public Overrides Function Undo(ByVal sender As Object) As Boolean
-        AppContext.ChartFormFactory.Current.IsUndoing = True
+        AppContext.ChartFormFactory.ActiveForm().IsUndoing = True
         ' Relies on SaveUndoState having built oldRange and newRange.
-        AppContext.ChartFormFactory.Current.DataSheet.SetActiveCell(oldRange.Row, oldRange.Column)
+        AppContext.ChartFormFactory.ActiveForm().DataSheet.SetActiveCell(oldRange.Row, oldRange.Column)
         ConditionChecker.EnsureActiveRowVisible()
-        AppContext.ChartFormFactory.Current.DataSheet.Models.Selection.ClearSelection()
-        AppContext.ChartFormFactory.Current.HeaderSheet.Models.Selection.ClearSelection()
+        AppContext.ChartFormFactory.ActiveForm().DataSheet.Models.Selection.ClearSelection()
+        AppContext.ChartFormFactory.ActiveForm().VarInfoSheet.Models.Selection.ClearSelection()
 
 
         With oldRange
-            If .RowCount > 0 And .ColumnCount > 0 Then AppContext.ChartFormFactory.Current.DataSheet.Models.Selection.AddSelection(.Row, .Column, .RowCount, .ColumnCount)
+            If .RowCount > 0 And .ColumnCount > 0 Then AppContext.ChartFormFactory.ActiveForm().DataSheet.Models.Selection.AddSelection(.Row, .Column, .RowCount, .ColumnCount)
         End With
         If snapshot.HasFirstHeaderRow Then
             With headerRange
-                If .RowCount > 0 And .ColumnCount > 0 Then AppContext.ChartFormFactory.Current.HeaderSheet.Models.Selection.AddSelection(.Row, .Column, .RowCount, .ColumnCount)
+                If .RowCount > 0 And .ColumnCount > 0 Then AppContext.ChartFormFactory.ActiveForm().VarInfoSheet.Models.Selection.AddSelection(.Row, .Column, .RowCount, .ColumnCount)
             End With
         End If
 
         If snapshot.HasLastHeaderRow Then
             With labelRange
-                If .RowCount > 0 And .ColumnCount > 0 Then AppContext.ChartFormFactory.Current.HeaderSheet.Models.Selection.AddSelection(.Row, .Column, .RowCount, .ColumnCount)
+                If .RowCount > 0 And .ColumnCount > 0 Then AppContext.ChartFormFactory.ActiveForm().VarInfoSheet.Models.Selection.AddSelection(.Row, .Column, .RowCount, .ColumnCount)
             End With
         End If
 
@@ -118,11 +118,11 @@ Friend NotInheritable Class RowHeaderUndoAction
         ' This clears whatever either state covered, so rows of a longer new block don't survive.
         ' With old 5 rows and new 8, it clears 8, refills 5 and leaves rows 6 to 8 empty.
         Dim clearRowCount As Integer = MathHelper.Max(newRange.RowCount, oldRange.RowCount)
-        AppContext.ChartFormFactory.Current.DataSheet.ClearRange(0, snapshot.FirstColumn - 1, clearRowCount, snapshot.ColumnCount, True)
+        AppContext.ChartFormFactory.ActiveForm().DataSheet.ClearRange(0, snapshot.FirstColumn - 1, clearRowCount, snapshot.ColumnCount, True)
 
-        If Not oldRange.IsValidRange(AppContext.ChartFormFactory.Current.DataSheet, False) Then Return False
+        If Not oldRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().DataSheet, False) Then Return False
         If dataText <> "" Then
-            SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.Current.DataSheet, oldRange, dataText, True)
+            SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().DataSheet, oldRange, dataText, True)
         End If
 
         With newRange
@@ -131,20 +131,20 @@ Friend NotInheritable Class RowHeaderUndoAction
             ConditionChecker.TryCommitRow(.Row + 1, .Row + clearRowCount, .Column + 1, .Column + .ColumnCount, False, True)
         End With
         If snapshot.HasFirstHeaderRow Then
-            If Not headerRange.IsValidRange(AppContext.ChartFormFactory.Current.HeaderSheet, False) Then Return False
+            If Not headerRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, False) Then Return False
             If headerText <> "" Then
-                SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.Current.HeaderSheet, headerRange, headerText, True)
+                SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, headerRange, headerText, True)
             End If
         End If
 
         If snapshot.HasLastHeaderRow Then
-            If Not labelRange.IsValidRange(AppContext.ChartFormFactory.Current.HeaderSheet, False) Then Return False
+            If Not labelRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, False) Then Return False
             If labelText <> "" Then
-                SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.Current.HeaderSheet, labelRange, labelText, True)
+                SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, labelRange, labelText, True)
             End If
         End If
 
-        AppContext.ChartFormFactory.Current.IsUndoing = False
+        AppContext.ChartFormFactory.ActiveForm().IsUndoing = False
         Return True
     End Function
 End Class

@@ -297,7 +297,7 @@ Namespace Charting
             If (m_rangeTobeDeleted.IsValidRange(AppContext.ChartFormFactory.ActiveForm.DataSheet, False)) Then
                 If m_DataBase <> "" Then
                     ' Data is restored last, after the inserted columns have their cell types.
-                    SheetExportHelpers.RestoreData(AppContext.ChartFormFactory.ActiveForm.DataSheet, m_rangeTobeDeleted, m_DataBase, False)
+                    SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm.DataSheet, m_rangeTobeDeleted, m_DataBase, False)
                 End If
             Else
                 Return False

@@ -121,7 +121,7 @@ Friend NotInheritable Class SingleRangeUndoAction
         o_Rng = _ranges(0)
 
         'Undo中
-        AppContext.ChartFormFactory.ActiveForm().s_FlgNotSet = True
+        AppContext.ChartFormFactory.ActiveForm().IsUndoing = True
         'カレントセルの設定
         o_SpdData.SetActiveCell(OldActiveCell.Row.Index, OldActiveCell.Column.Index)
 
@@ -149,7 +149,7 @@ Friend NotInheritable Class SingleRangeUndoAction
 
 
         'Undo中
-        AppContext.ChartFormFactory.ActiveForm().s_FlgNotSet = False
+        AppContext.ChartFormFactory.ActiveForm().IsUndoing = False
         Return True
 
     End Function
@@ -246,7 +246,7 @@ Friend NotInheritable Class MultiRangeUndoAction
     Public Overrides Function Undo(ByVal sender As Object) As Boolean
 
         'Undo中
-        AppContext.ChartFormFactory.ActiveForm().s_FlgNotSet = True
+        AppContext.ChartFormFactory.ActiveForm().IsUndoing = True
 
         ' Restores the index selection captured in SaveUndoState before any cell is touched.
         Call FormulaHelpers.SelectByIndices(SelectedCount, SelectedIndices)
@@ -293,7 +293,7 @@ Friend NotInheritable Class MultiRangeUndoAction
         Next
 
         'Undo中
-        AppContext.ChartFormFactory.ActiveForm().s_FlgNotSet = False
+        AppContext.ChartFormFactory.ActiveForm().IsUndoing = False
         Return True
 
     End Function
@@ -338,7 +338,7 @@ Friend NotInheritable Class MultiRangeTransformUndoAction
     Public Overrides Function PerformUndoAction(ByVal sender As Object) As Boolean
 
         'Undo中
-        AppContext.ChartFormFactory.ActiveForm().s_FlgNotSet = True
+        AppContext.ChartFormFactory.ActiveForm().IsUndoing = True
 
         'カレントセルの設定
         AppContext.ChartFormFactory.ActiveForm().DataSheet().SetActiveCell(_ranges(1).Row, _ranges(1).Column)
@@ -372,7 +372,7 @@ Friend NotInheritable Class MultiRangeTransformUndoAction
         End If
 
         'Undo中
-        AppContext.ChartFormFactory.ActiveForm().s_FlgNotSet = False
+        AppContext.ChartFormFactory.ActiveForm().IsUndoing = False
         Return True
 
     End Function
@@ -415,7 +415,7 @@ Friend NotInheritable Class MultiRangeTransformUndoAction
     Public Overrides Function Undo(ByVal sender As Object) As Boolean
 
         'Undo中
-        AppContext.ChartFormFactory.ActiveForm().s_FlgNotSet = True
+        AppContext.ChartFormFactory.ActiveForm().IsUndoing = True
 
         'カレントセルの設定
         AppContext.ChartFormFactory.ActiveForm().DataSheet().SetActiveCell(_ranges(1).Row, _ranges(1).Column)
@@ -454,7 +454,7 @@ Friend NotInheritable Class MultiRangeTransformUndoAction
         Next
 
         'Undo中
-        AppContext.ChartFormFactory.ActiveForm().s_FlgNotSet = False
+        AppContext.ChartFormFactory.ActiveForm().IsUndoing = False
         Return True
 
     End Function
