@@ -268,21 +268,21 @@ Partial Module ConditionChecker
 					If .Context.HasFilter Then
 						' M keeps the row count from before the filter, so rows that drop out can
 						' be reset below.
-						M = .Context.DataSets(0).RowCount
-						.Context.DataSets(0).varNoMax = ExportHelpers.CountActiveRows()
-						.Context.DataSets(0).RowCount = .Context.DataSets(0).varNoMax
+						M = .Context.EvalContexts(0).rowNoMax
+						.Context.EvalContexts(0).varNoMax = ExportHelpers.CountActiveRows()
+						.Context.EvalContexts(0).rowNoMax = .Context.EvalContexts(0).varNoMax
 						If ClearOnly Then
 							FirstRow = 1
-							LastRow = .Context.DataSets(0).RowCount
+							LastRow = .Context.EvalContexts(0).rowNoMax
 						Else
 							' The restyle range starts no later than just past the old last row.
 							' If the row count grew, the range runs to the new end so that added
 							' rows are styled.
 							FirstRow = MathHelper.MinInteger(FirstRow, M + 1)
-							If M < .Context.DataSets(0).RowCount Then
-								LastRow = .Context.DataSets(0).RowCount
+							If M < .Context.EvalContexts(0).rowNoMax Then
+								LastRow = .Context.EvalContexts(0).rowNoMax
 							Else
-								LastRow = MathHelper.MinInteger(LastRow, .Context.DataSets(0).RowCount)
+								LastRow = MathHelper.MinInteger(LastRow, .Context.EvalContexts(0).rowNoMax)
 							End If
 						End If
 						For cx = FirstRow To LastRow
@@ -294,7 +294,7 @@ Partial Module ConditionChecker
 						EnsureActiveRowVisible()
 						' These rows fall beyond the new count and are returned to default styling
 						' and made visible. Sheet row indexes are zero-based, hence d - 1.
-						For d = .Context.DataSets(0).RowCount + 1 To M
+						For d = .Context.EvalContexts(0).rowNoMax + 1 To M
 							AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(d - 1).ResetBackColor()
 							AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(d - 1).Tag = False
 							AppContext.ChartFormFactory.ActiveForm().DataSheet().RowHeader.Rows(d - 1).Font = New Font(AppContext.ChartFormFactory.ActiveForm().FpSpread1().Font, FontStyle.Regular)

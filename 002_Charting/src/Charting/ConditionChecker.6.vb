@@ -13,46 +13,46 @@ Partial Friend Module ConditionChecker
         With AppContext.ChartFormFactory.ActiveForm()
             ' way is a 1-based row number. Every grid access below subtracts 1 to reach the
             ' 0-based sheet row.
-            .Context.CaseRows(0).obsIndex = way
+            .Context.EvalContexts(0).obsIndex = way
             ' With no items, ApplyRowValues is skipped and the statement is evaluated against an
             ' array that is still empty.
-            If .Context.CaseRows(0).ItemCount > 0 Then
-                ExportHelpers.ApplyRowValues(.Context.CaseRows(0).obsIndex, .Context.CaseRows(0).ItemCount, .Context.CaseRows(0).valueRecords, tmpEndMissNo, lngCol)
+            If .Context.EvalContexts(0).varCount > 0 Then
+                ExportHelpers.ApplyRowValues(.Context.EvalContexts(0).obsIndex, .Context.EvalContexts(0).varCount, .Context.EvalContexts(0).valueRecords, tmpEndMissNo, lngCol)
                 ' Missing values are overwritten only when ApplyRowValues reported a positive
                 ' lngCol.
                 If lngCol > 0 Then
-                    For i = 1 To .Context.CaseRows(0).ItemCount
-                        If .Context.CaseRows(0).valueRecords(i).IsMissing Then
+                    For i = 1 To .Context.EvalContexts(0).varCount
+                        If .Context.EvalContexts(0).valueRecords(i).IsMissing Then
                             ' A missing cell is given a value close to the most negative Double,
                             ' in place of whatever ApplyRowValues wrote.
-                            tmpEndMissNo(.Context.CaseRows(0).valueRecords(i).VarNo) = -1.7E+308
+                            tmpEndMissNo(.Context.EvalContexts(0).valueRecords(i).VarNo) = -1.7E+308
                         End If
                     Next
                 End If
             End If
 
-            FormulaParser.Evaluate(.Context.Statements(0), .Context.CaseRows(0), tmpEndMissNo)
+            FormulaParser.Evaluate(.Context.CalcStates(0), .Context.EvalContexts(0), tmpEndMissNo)
 
             ' A nonzero result means the row passes the filter. Zero means it is excluded.
-            If MathHelper.ReadDouble(.Context.Statements(0).Result) <> 0.0 Then
-                AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(.Context.CaseRows(0).obsIndex - 1).ResetBackColor()
+            If MathHelper.ReadDouble(.Context.CalcStates(0).Result) <> 0.0 Then
+                AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(.Context.EvalContexts(0).obsIndex - 1).ResetBackColor()
                 ' Tag holds the excluded state of the row: False here, True in the branch below.
-                AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(.Context.CaseRows(0).obsIndex - 1).Tag = False
-                AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(.Context.CaseRows(0).obsIndex - 1).ForeColor = Nothing
-                AppContext.ChartFormFactory.ActiveForm().DataSheet().RowHeader.Rows(.Context.CaseRows(0).obsIndex - 1).ForeColor = Color.Green
-                AppContext.ChartFormFactory.ActiveForm().DataSheet().RowHeader.Rows(.Context.CaseRows(0).obsIndex - 1).Font = New Font(AppContext.ChartFormFactory.ActiveForm().FpSpread1().Font, FontStyle.Bold)
+                AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(.Context.EvalContexts(0).obsIndex - 1).Tag = False
+                AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(.Context.EvalContexts(0).obsIndex - 1).ForeColor = Nothing
+                AppContext.ChartFormFactory.ActiveForm().DataSheet().RowHeader.Rows(.Context.EvalContexts(0).obsIndex - 1).ForeColor = Color.Green
+                AppContext.ChartFormFactory.ActiveForm().DataSheet().RowHeader.Rows(.Context.EvalContexts(0).obsIndex - 1).Font = New Font(AppContext.ChartFormFactory.ActiveForm().FpSpread1().Font, FontStyle.Bold)
                 ' This is set explicitly so that a row hidden by an earlier evaluation reappears
                 ' once it passes again.
-                AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(.Context.CaseRows(0).obsIndex - 1).Visible = True
+                AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(.Context.EvalContexts(0).obsIndex - 1).Visible = True
             Else
-                AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(.Context.CaseRows(0).obsIndex - 1).BackColor = Color.WhiteSmoke
-                AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(.Context.CaseRows(0).obsIndex - 1).ForeColor = Color.Gray
-                AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(.Context.CaseRows(0).obsIndex - 1).Tag = True
-                AppContext.ChartFormFactory.ActiveForm().DataSheet().RowHeader.Rows(.Context.CaseRows(0).obsIndex - 1).Font = New Font(AppContext.ChartFormFactory.ActiveForm().FpSpread1().Font, FontStyle.Regular)
-                AppContext.ChartFormFactory.ActiveForm().DataSheet().RowHeader.Rows(.Context.CaseRows(0).obsIndex - 1).ForeColor = Color.Gray
+                AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(.Context.EvalContexts(0).obsIndex - 1).BackColor = Color.WhiteSmoke
+                AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(.Context.EvalContexts(0).obsIndex - 1).ForeColor = Color.Gray
+                AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(.Context.EvalContexts(0).obsIndex - 1).Tag = True
+                AppContext.ChartFormFactory.ActiveForm().DataSheet().RowHeader.Rows(.Context.EvalContexts(0).obsIndex - 1).Font = New Font(AppContext.ChartFormFactory.ActiveForm().FpSpread1().Font, FontStyle.Regular)
+                AppContext.ChartFormFactory.ActiveForm().DataSheet().RowHeader.Rows(.Context.EvalContexts(0).obsIndex - 1).ForeColor = Color.Gray
                 ' Excluded rows are only greyed unless HideExcluded is set. Visibility is never
                 ' changed here when the setting is off.
-                If .Context.HideExcluded Then AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(.Context.CaseRows(0).obsIndex - 1).Visible = False
+                If .Context.HideExcluded Then AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(.Context.EvalContexts(0).obsIndex - 1).Visible = False
             End If
         End With
     End Sub
@@ -89,7 +89,7 @@ Partial Friend Module ConditionChecker
                 If .Context.HasStatement Then
                     ' A column at or past ColumnLimit skips validation and always refreshes the
                     ' rows and returns True.
-                    If Col < .Context.CaseRows(0).ColumnLimit Then
+                    If Col < .Context.EvalContexts(0).varNoEnd Then
                         DummyError = ValidStatements(Col0, Col1)
                         ' When the range check flagged the edit but the statements did not, any
                         ' transformation whose source lies in Col0..Col1 has its target column
@@ -151,9 +151,9 @@ Partial Friend Module ConditionChecker
         With AppContext.ChartFormFactory.ActiveForm()
             If .Context.FilterActive Then
                 If .Context.HasStatement Then
-                    For i2 = 1 To .Context.Statements(0).ItemCount
+                    For i2 = 1 To .Context.CalcStates(0).ColumnCount
                         ' VarCodes are 1-based column numbers, hence the -1 for the header cell.
-                        cVarCodeX = .Context.Statements(0).VarCodes(i2)
+                        cVarCodeX = .Context.CalcStates(0).ColumnList(i2)
                         If AppContext.ChartFormFactory.ActiveForm().DataSheet().Columns(cVarCodeX - 1).Locked Then
                             AppContext.ChartFormFactory.ActiveForm().DataSheet().ColumnHeader.Cells(0, cVarCodeX - 1).Renderer = AppContext.ChartFormFactory.ActiveForm().ECHR_TransFilter
                         Else

@@ -18,7 +18,7 @@ Partial Module ConditionChecker
 			AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(i - 1).Visible = True
 		Next i
 		ApplyColumnRenderers()
-		Dim nv As Integer = AppContext.ChartFormFactory.ActiveForm().Context.Datasets(0).varNoMax
+		Dim nv As Integer = AppContext.ChartFormFactory.ActiveForm().Context.EvalContexts(0).varNoMax
 
 		Dim oldColor As System.Drawing.Color
 		For i = 1 To nv
@@ -53,7 +53,7 @@ Partial Module ConditionChecker
 			System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 			If filterOn Then
 				.Context.RowFilterOn = True
-				For i = 1 To .Context.Datasets(0).rowNoMax
+				For i = 1 To .Context.EvalContexts(0).rowNoMax
 					' Only rows whose Tag is True are hidden. All other rows keep their current
 					' visibility.
 					If AppContext.ChartFormFactory.ActiveForm().DataSheet().Rows(i - 1).Tag = True Then

@@ -100,6 +100,16 @@ Partial Module ImportSettings
         Dim RowLimit As Integer
         Dim CurrentRow As Integer
         Dim AutoRange As Integer
+        ' The row being evaluated (1-based) and the values of the variables the formula uses:
+        ' valueRecords(1 To varCount).
+        Dim obsIndex As Integer
+        Dim valueRecords() As ValueModule.ValueType
+        Dim varCount As Integer
+        ' The last data column, the last column the evaluation reads, the last row, and 0 or an error code.
+        Dim varNoMax As Integer
+        Dim varNoEnd As Integer
+        Dim rowNoMax As Integer
+        Dim status As Integer
     End Structure
 
 End Module

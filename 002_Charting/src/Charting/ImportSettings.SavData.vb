@@ -38,6 +38,9 @@ Partial Module ImportSettings
         Dim ShowOutput As Boolean
         Dim Verbose As Boolean
         Dim bOKtoCompute As Boolean
+        ' The parsed filter statement and the row context it is evaluated in (element 0).
+        Dim CalcStates() As CalcState
+        Dim EvalContexts() As EvalContext
 
         Property FilterConditions As FilterType
             Get
