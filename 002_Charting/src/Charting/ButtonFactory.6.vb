@@ -5,18 +5,6 @@ Partial Module ButtonFactory
     Partial Public Structure LayoutState
 
 #Region "Declarations"
-        ' The cursor of the layout: Position is the top and Adjustment the left of the next control,
-        ' DefaultSpacing the step between lines and columns; Counters holds one entry per pushed
-        ' level, Index the current one.
-        Public Position As Integer
-        Public Adjustment As Integer
-        Public DefaultSpacing As Integer
-        Public Counters() As Counter
-        Public Index As Integer
-        Public Mode As ButtonMode
-        Public Dirty As Boolean
-        Public Highlight As Boolean
-        Public IsComplete As Boolean
 #End Region
 
         ''' <summary>

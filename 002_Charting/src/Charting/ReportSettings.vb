@@ -329,7 +329,7 @@ Module ReportSettings
     Public LineSeparator As String = ChrW(&HE014)
     Public ListDelimiter As String = ChrW(&HE015)
     Public ListSeparator As String = ChrW(&HE016)
-    Public MainPanelForms() As Integer
+    Public MainPanelForms() As BRAVATRO.PanelFrm
     Public MAX_GROUP_SIZE As Integer
     Public MaxGroups As Integer
     Public MaxItems As Integer
@@ -375,8 +375,8 @@ Module ReportSettings
     Public PageLimit As Integer
     Public PageLineMax As Integer
     Public PageOrientation As Integer
-    Public PanelForms() As Integer
-    Public Panels() As Integer
+    Public PanelForms() As BRAVATRO.PanelFrm
+    Public Panels() As BRAVATRO.PanelFrm
     Public PanelState As Integer
     Public ParmDelimiter As String = ChrW(&HE018)
     Public ParseMode As Integer
