@@ -16,4 +16,12 @@ Public Module ObjectUnwrapper
         End Using
     End Function
 
+    ''' <summary>
+    ''' Loads a form before it is shown or used: its window is created. Reached through My.Forms,
+    ''' a form that was closed in between comes back as a new instance.
+    ''' </summary>
+    Public Sub Unwrap(ByVal target As System.Windows.Forms.Form)
+        Dim handle As IntPtr = target.Handle
+    End Sub
+
 End Module
