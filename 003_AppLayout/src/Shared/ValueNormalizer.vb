@@ -10,4 +10,23 @@ Public Module ValueNormalizer
         state = If(FileChecker.FolderExists(folder), 1, 0)
     End Sub
 
+    ''' <summary>
+    ''' The seven value-set steps of CalendarState.Startup after the set-up. The files hold no value
+    ''' sets for them (the settings that follow come from LoadSettings2), so they change nothing.
+    ''' </summary>
+    Public Sub InitializeSet1()
+    End Sub
+    Public Sub InitializeSet2()
+    End Sub
+    Public Sub InitializeSet3()
+    End Sub
+    Public Sub InitializeSet4()
+    End Sub
+    Public Sub InitializeSet5()
+    End Sub
+    Public Sub InitializeSet6()
+    End Sub
+    Public Sub InitializeSet7()
+    End Sub
+
 End Module
