@@ -15,7 +15,7 @@ Partial Module LabelLayout
 		With panel
 			.IsFilling = True
 			For tabNo = 1 To .NumTabs
-				.LayoutPanel1.Item(tabNo).Enabled = True 'We want to be able to write to all Text/Combo/Radio/Checkboxes on the Panel
+				.LayoutPanel1(tabNo).Enabled = True 'We want to be able to write to all Text/Combo/Radio/Checkboxes on the Panel
 			Next tabNo
 
 			For itemNo = 1 To count 'fill panel display with values currently in memory
@@ -93,7 +93,7 @@ Partial Module LabelLayout
 			' After filling, only the active tab stays enabled.
 			For otherTab = 1 To .NumTabs
 				If otherTab <> .ActiveTabIndex Then
-					.LayoutPanel1.Item(otherTab).Enabled = False
+					.LayoutPanel1(otherTab).Enabled = False
 				End If
 			Next otherTab
 
