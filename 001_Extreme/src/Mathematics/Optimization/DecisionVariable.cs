@@ -1,0 +1,11 @@
+namespace Extreme.Mathematics.Optimization
+{
+    /// <summary>
+    /// A variable of an optimization model: a named value, with bounds, that the solver chooses.
+    /// </summary>
+    public class DecisionVariable : OptimizationModelEntity
+    {
+        internal DecisionVariable(string name)
+            : base(name) { }
+    }
+}
