@@ -101,7 +101,7 @@ internal class ComplexHermitianEigenvalueDecomposition<T> : Extreme.Mathematics.
 
 	public override Vector<Complex<T>> SolveInto(TransposeOperation operation, Vector<Complex<T>> rightHandSide, Vector<Complex<T>> result)
 	{
-		VerifyOperation();
+		Decompose();
 		LinearOperator<Complex<T>>.YF(rightHandSide, "rightHandSide");
 		if (BaseMatrix.RowCount != rightHandSide.Length)
 			throw new DimensionMismatchException(
@@ -122,7 +122,7 @@ internal class ComplexHermitianEigenvalueDecomposition<T> : Extreme.Mathematics.
 
 	public override Matrix<Complex<T>> SolveInto(TransposeOperation operation, Matrix<Complex<T>> rightHandSide, Matrix<Complex<T>> result)
 	{
-		VerifyOperation();
+		Decompose();
 		LinearOperator<Complex<T>>.YF(rightHandSide, "rightHandSide");
 		if (BaseMatrix.RowCount != rightHandSide.RowCount)
 			throw new ArgumentException(StringResources.GetString("operationDimensionMismatch"),

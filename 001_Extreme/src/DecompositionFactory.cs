@@ -1,3 +1,4 @@
+using Extreme.Mathematics.Generic.LinearAlgebra;
 namespace Extreme
 {
   /// <summary>
@@ -67,7 +68,7 @@ namespace Extreme
 
 			public virtual Mathematics.Generic.LinearAlgebra.LUDecomposition<A> CreateLU(Mathematics.Generic.Matrix<A> matrix, bool overwrite)
 			{
-				return new FN<A>(matrix, overwrite);
+				return new LUDecompositionImplementation<A>(matrix, overwrite);
 			}
 
 			public virtual Mathematics.Generic.LinearAlgebra.CholeskyDecomposition<A> CreateCholesky(Mathematics.Generic.Matrix<A> matrix, bool overwrite)
@@ -78,7 +79,7 @@ namespace Extreme
 				if (System.Object.ReferenceEquals(symmetric, null))
 					throw new System.ArgumentException();
 
-				return new EN<A>(symmetric, overwrite);
+				return new CholeskyDecompositionImplementation<A>(symmetric, overwrite);
 			}
 
 			public virtual Mathematics.Generic.LinearAlgebra.IndefiniteDecomposition<A> CreateSymmetricIndefinite(Mathematics.Generic.Matrix<A> matrix, bool overwrite)
@@ -108,9 +109,9 @@ namespace Extreme
 				// conversion.
 				Mathematics.Generic.LinearAlgebra.SymmetricMatrix<A> symmetric = matrix as Mathematics.Generic.LinearAlgebra.SymmetricMatrix<A>;
 				if (!System.Object.ReferenceEquals(symmetric, null))
-					return new PN<A>(symmetric, overwrite);
+					return new SymmetricEigenvalueDecomposition<A>(symmetric, overwrite);
 				else
-					return new GN<A>(matrix.AsDenseMatrix(), overwrite);
+					return new NonsymmetricEigenvalueDecompositionConcreteForDense<A>(matrix.AsDenseMatrix(), overwrite);
 			}
 
 			public virtual Mathematics.Generic.LinearAlgebra.SingularValueDecomposition<A> CreateSingularValue(Mathematics.Generic.Matrix<A> matrix, Mathematics.LinearAlgebra.SingularValueDecompositionFactors factors, bool overwrite)
@@ -123,12 +124,12 @@ namespace Extreme
 
 			public virtual Mathematics.Generic.LinearAlgebra.LUDecomposition<A> CreateBandLU(Mathematics.Generic.LinearAlgebra.BandMatrix<A> matrix, bool overwrite)
 			{
-				return new UM<A>(matrix, overwrite);
+				return new BandLUDecomposition<A>(matrix, overwrite);
 			}
 
 			public virtual Mathematics.Generic.LinearAlgebra.CholeskyDecomposition<A> CreateBandCholesky(Mathematics.Generic.LinearAlgebra.BandMatrix<A> matrix, bool overwrite)
 			{
-				return new TM<A>(matrix, overwrite);
+				return new BandCholeskyDecomposition<A>(matrix, overwrite);
 			}
 			#endregion
 
@@ -136,7 +137,7 @@ namespace Extreme
 
 			public virtual Mathematics.Generic.LinearAlgebra.LUDecomposition<A> CreateSparseLU(Mathematics.Generic.LinearAlgebra.SparseMatrix<A> matrix, bool overwrite)
 			{
-				return new ON<A>(matrix, overwrite);
+				return new SparseLUDecomposition<A>(matrix, overwrite);
 			}
 
 			public virtual Mathematics.Generic.LinearAlgebra.CholeskyDecomposition<A> CreateSparseCholesky(Mathematics.Generic.LinearAlgebra.SparseCompressedColumnMatrix<A> matrix, bool overwrite)

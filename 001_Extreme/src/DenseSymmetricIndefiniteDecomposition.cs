@@ -93,7 +93,7 @@ namespace Extreme
         public override DenseVector Solve(DenseVector rightHandSide, bool overwrite)
         {
             if (object.ReferenceEquals(rightHandSide, null)) throw new ArgumentNullException("rightHandSide");
-            if (BaseMatrix.colCount != rightHandSide.Length) throw new DimensionMismatchException(
+            if (BaseMatrix.columnCount != rightHandSide.Length) throw new DimensionMismatchException(
                 DimensionType.Length, "rightHandSide",
                 DimensionType.Column);
 
@@ -106,14 +106,14 @@ namespace Extreme
             // Cloned so that the caller's vector is left unchanged when overwrite is false.
             if (!overwrite) result = (DenseVector)result.Clone();
 
-            var rhsData = result.GetArrayData();
+            var rhsData = result.YF();
 
             int info;
             // The vector is passed as an n-by-1 array, a single right-hand side.
             CI.Decompositions.SymmetricSolve(factoredMatrix.triangleMode, factoredMatrix.rowCount, 1, factoredMatrix.Storage,
                 pivots, rhsData.AsArray2DFrom(0, result.length), out info);
 
-            result.SetArrayData(rhsData);
+            result.YF(rhsData);
 
             return result;
         }
@@ -121,7 +121,7 @@ namespace Extreme
         public override DenseMatrix Solve(DenseMatrix rightHandSide, bool overwrite)
         {
             if (object.ReferenceEquals(rightHandSide, null)) throw new ArgumentNullException("rightHandSide");
-            if (BaseMatrix.colCount != rightHandSide.rowCount) throw new DimensionMismatchException(
+            if (BaseMatrix.columnCount != rightHandSide.rowCount) throw new DimensionMismatchException(
                 DimensionType.Row, "rightHandSide",
                 DimensionType.Column);
 
@@ -133,13 +133,13 @@ namespace Extreme
 
             if (!overwrite) result = result.ToDenseMatrix();
 
-            var rhsData = result.GetArrayData();
+            var rhsData = result.YF();
 
             int info;
-            CI.Decompositions.SymmetricSolve(factoredMatrix.triangleMode, factoredMatrix.rowCount, result.colCount, factoredMatrix.Storage,
+            CI.Decompositions.SymmetricSolve(factoredMatrix.triangleMode, factoredMatrix.rowCount, result.columnCount, factoredMatrix.Storage,
                 pivots, rhsData, out info);
 
-            result.SetArrayData(rhsData);
+            result.YF(rhsData);
 
             return result;
         }
@@ -207,7 +207,7 @@ namespace Extreme
             // dimension times the one-norm. For example, a 3-by-3 matrix with norm 10 gives
             // 2.22e-16 * 3 * 10 = 6.66e-15.
             if (tolerance < 0.0) tolerance = 2.220446049250313e-16 *
-                Math.Max(BaseMatrix.rowCount, BaseMatrix.colCount) * BaseMatrix.OneNorm();
+                Math.Max(BaseMatrix.rowCount, BaseMatrix.columnCount) * BaseMatrix.OneNorm();
 
             var diagonal = LowerTriangularFactor.GetDiagonal(0);
 

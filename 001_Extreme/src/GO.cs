@@ -10,7 +10,7 @@ namespace Extreme
     /// Chooses managed decomposition classes for complex matrices; each override only wraps the
     /// argument in a decomposition object, and the work is left to that object.
     /// </summary>
-    internal class GO<A> : DecompositionFactory<Complex<A>>
+    internal class GO<A> : DecompositionFactory<Complex<A>> where A : struct, IEquatable<A>, IComparable<A>
     {
         /// <summary>
         /// Computes the LU decomposition using fully managed code.
@@ -67,7 +67,7 @@ namespace Extreme
         {
             // The QR routine works on dense storage, so band, sparse or view inputs are turned
             // into dense form first.
-            return new BN<A>(matrix.AsDenseMatrix(), includeFactors);
+            return new ComplexQRDecomposition<A>(matrix.AsDenseMatrix(), includeFactors);
         }
 
         /// <summary>
@@ -85,7 +85,7 @@ namespace Extreme
             HermitianMatrix<Complex<A>> hermitian = matrix as HermitianMatrix<Complex<A>>;
             // The storage type picks the routine: a HermitianMatrix takes the Hermitian path, and
             // a dense matrix with Hermitian values still takes the general path below.
-            if (hermitian != null) return new DN<A>(hermitian, includeFactors);
+            if (hermitian != null) return new ComplexHermitianEigenvalueDecomposition<A>(hermitian, includeFactors);
             // The general path also takes a dense form of the input.
             return new NonHermitianEigenvalueDecomposition<A>(matrix.AsDenseMatrix(), includeFactors);
         }
@@ -104,7 +104,7 @@ namespace Extreme
             matrix, SingularValueDecompositionFactors includeFactors, bool squareFactors)
         {
             // The singular value routine, like QR, only receives dense storage.
-            return new CN<A>(matrix.AsDenseMatrix(), includeFactors, squareFactors);
+            return new ComplexSingularValueDecomposition<A>(matrix.AsDenseMatrix(), includeFactors, squareFactors);
         }
 
         /// <summary>
@@ -128,7 +128,7 @@ namespace Extreme
         /// <returns>An <see cref="CholeskyDecomposition{T}"/> that holds the results of the decomposition.</returns>
         public override CholeskyDecomposition<Complex<A>> CreateBandCholesky(BandMatrix<Complex<A>> matrix, bool includeFactors)
         {
-            return new VM<A>(matrix, includeFactors);
+            return new ComplexBandCholeskyDecomposition<A>(matrix, includeFactors);
         }
 
         /// <summary>
@@ -142,7 +142,7 @@ namespace Extreme
         {
             // Unlike the dense and band routines, the sparse classes take the full element type
             // Complex<A> as their type argument.
-            return new ON<Complex<A>>(matrix, includeFactors);
+            return new SparseLUDecomposition<Complex<A>>(matrix, includeFactors);
         }
 
         /// <summary>
@@ -168,7 +168,7 @@ namespace Extreme
         {
             // The trivial flag is handed to the solver unchanged; its meaning is defined by the
             // solver.
-            return new EO<A>(matrix, trivial);
+            return new ComplexTriangularDecomposition<A>(matrix, trivial);
         }
     }
 }

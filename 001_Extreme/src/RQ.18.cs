@@ -3,7 +3,6 @@ using Extreme.Mathematics;
 using Extreme.Mathematics.Implementation;
 using Extreme.Mathematics.Optimization;
 using Extreme.Mathematics.Generic;
-using Extreme.Mathematics.Curves;
 using Extreme.Statistics;
 using Extreme.Statistics.Distributions;
 using Extreme.Mathematics.LinearAlgebra;

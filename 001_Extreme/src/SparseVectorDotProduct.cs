@@ -1,5 +1,4 @@
 using Extreme.Mathematics.Algorithms;
-using Extreme.Mathematics.Curves;
 
 namespace Extreme
 {

@@ -92,36 +92,4 @@ namespace Extreme
     }
   }
 
-  /// <summary>
-  /// Presents every stride-th element of another vector, from a start index to an end index
-  /// (both inclusive), as a vector of its own. Reads and writes go to the other vector.
-  /// </summary>
-  internal sealed class StridedSubvector : Extreme.Mathematics.Vector
-  {
-    private readonly Extreme.Mathematics.Vector vector;
-    private readonly int offset;
-    private readonly int stride;
-
-    /// <summary>
-    /// Length counts the endpoints inclusively. With start 0, end 6 and stride 3 the view
-    /// holds elements 0, 3 and 6.
-    /// </summary>
-    internal StridedSubvector(Extreme.Mathematics.Vector vector, int startIndex, int endIndex, int stride, Intent intent)
-      : base(1 + Math.Abs(endIndex - startIndex) / Math.Abs(stride))
-    {
-      this.vector = vector;
-      this.offset = startIndex;
-      this.stride = stride;
-    }
-
-    public override double GetValue(int index)
-    {
-      return vector.GetValue(offset + index * stride);
-    }
-
-    public override void SetValue(double value, int index)
-    {
-      vector.SetValue(value, offset + index * stride);
-    }
-  }
 }

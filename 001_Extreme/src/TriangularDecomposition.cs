@@ -95,7 +95,7 @@ namespace Extreme
     /// <param name="overwrite">if set to <c>true</c> overwrite this object.</param>
     public override Mathematics.Generic.Matrix<A> GetInverse(bool overwrite)
     {
-      RequireDecomposed();
+      Decompose();
       Mathematics.Generic.LinearAlgebra.TriangularMatrix<A> result;
 
       // A shallow copy shares storage with the base matrix. With overwrite set, the inversion
@@ -118,7 +118,7 @@ namespace Extreme
     /// </returns>
     public override A EstimateConditionNumber()
     {
-      RequireDecomposed();
+      Decompose();
 
       A rcond = EstimateCondition((BaseMatrix as Mathematics.Generic.LinearAlgebra.TriangularMatrix<A>));
       // Converts the reciprocal estimate into the condition number. For example, an estimate of

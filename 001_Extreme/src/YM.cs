@@ -54,7 +54,7 @@ namespace Extreme
         this.pivots, out pivotCount);
 
       A epsilon = Operations<A>.Epsilon;
-      A minDiag = this.hermDec.GetDiagonal(0).AbsoluteMin();
+      A minDiag = this.hermDec.GetDiagonal(0).AbsoluteMin().Re;
       // A diagonal entry at or below machine epsilon in magnitude marks the matrix singular;
       // solving and inversion then throw.
       if(Operations<A>.LessThanOrEqual(minDiag, epsilon)) // Singular matrix
@@ -97,7 +97,7 @@ namespace Extreme
         result = Vector<Complex<A>>.Create(rightHandSide.Length);
 
       else if(result.Length != rightHandSide.Length)
-        DimensionChecks.Throw("rightHandSide", "result");
+        ThrowHelper.ThrowDimensionMismatch("rightHandSide", "result");
 
       // Arrays that should be modified
       DenseVector<Complex<A>> denseResult = result.AsDenseVector();
@@ -137,9 +137,9 @@ namespace Extreme
       else
       {
         if(result.RowCount != rightHandSide.RowCount)
-          throw MatrixLocal.Create("rightHandSide", "result");
+          throw ThrowHelper.RowCountMismatch("rightHandSide", "result");
         if(result.ColumnCount != rightHandSide.ColumnCount)
-          throw MatrixLocal.Create2("rightHandSide", "result");
+          throw ThrowHelper.ColumnCountMismatch("rightHandSide", "result");
       }
 
       // Arrays that should be modified

@@ -72,7 +72,7 @@ namespace Extreme
       if(info > 0) SetSingular();
       else
       {
-        A val = lu.GetDiagonal(0).AbsoluteMin();
+        A val = lu.GetDiagonal(0).AbsoluteMin().Re;
         if(Operations<A>.LessThanOrEqual(val, threshold)) SetSingular();
       }
 
@@ -105,7 +105,7 @@ namespace Extreme
 
     public override Vector<Complex<A>> SolveInto(TransposeOperation operation, Vector<Complex<A>> rightHandSide, Vector<Complex<A>> result)
     {
-      CheckState();
+      Decompose();
 
       LinearOperator<Complex<A>>.YF(rightHandSide, "rightHandSide");
 
@@ -127,7 +127,7 @@ namespace Extreme
         result = Vector<Complex<A>>.Create(rightHandSide.Length);
 
       else if(result.Length != rightHandSide.Length)
-        DimensionChecks.Throw("rightHandSide", "result");
+        ThrowHelper.ThrowDimensionMismatch("rightHandSide", "result");
 
       // The solve works in place, so the result must be a writable copy holding the right-hand
       // side.
@@ -152,12 +152,12 @@ namespace Extreme
 
     public override Matrix<Complex<A>> SolveInto(TransposeOperation operation, Matrix<Complex<A>> rightHandSide, Matrix<Complex<A>> result)
     {
-      CheckState();
+      Decompose();
 
       LinearOperator<Complex<A>>.YF(rightHandSide, "rightHandSide");
 
       if(BaseMatrix.RowCount != rightHandSide.RowCount)
-        throw MatrixLocal.Create("rightHandSide");
+        throw ThrowHelper.RowCountMismatch("rightHandSide");
 
       bool doWork = DecomposeCore(false);
 
@@ -166,7 +166,7 @@ namespace Extreme
       {
         // possibly store decomposition results
         if(doWork && lu.ElementOrder == MatrixElementOrder.RowMajor)
-          lu.SetRawStorage(matrix);
+          lu.SetRawStorage(this.matrix);
         throw new MatrixSingularException();
       }
 
@@ -174,10 +174,10 @@ namespace Extreme
         result = Matrix<Complex<A>>.Create(rightHandSide.RowCount, rightHandSide.ColumnCount);
 
       else if(result.RowCount != rightHandSide.RowCount)
-        throw MatrixLocal.Create("rightHandSide", "result");
+        throw ThrowHelper.RowCountMismatch("rightHandSide", "result");
 
       else if(result.ColumnCount != rightHandSide.ColumnCount)
-        throw MatrixLocal.Create2("rightHandSide", "result");
+        throw ThrowHelper.ColumnCountMismatch("rightHandSide", "result");
 
       result = rightHandSide.CopyToOrClone(result, CloningMethod.AllElementsWritable);
 

@@ -489,6 +489,15 @@ namespace Extreme.Mathematics
         }
 
         /// <summary>
+        /// The matrix itself when it is dense, otherwise a dense copy.
+        /// </summary>
+        public DenseMatrix AsDenseMatrix()
+        {
+            var dense = this as DenseMatrix;
+            return ReferenceEquals(dense, null) ? ToDenseMatrix() : dense;
+        }
+
+        /// <summary>
         /// A dense copy of the matrix.
         /// </summary>
         public DenseMatrix ToDenseMatrix()

@@ -12,5 +12,14 @@ namespace Extreme.Mathematics
         {
             return values == null ? 0 : values.Count;
         }
+
+        /// <summary>
+        /// The length of an array that may be <c>null</c>: an array argument matches this overload
+        /// exactly, so it does not stand between GetLength(Array) and the list overload.
+        /// </summary>
+        internal static int GetLength<T>(T[] values)
+        {
+            return values == null ? 0 : values.Length;
+        }
     }
 }

@@ -575,7 +575,7 @@ namespace Extreme.Mathematics.Generic
         /// Reorders the elements: element k moves to index permutation[k], or with
         /// <paramref name="inverse"/> back from there.
         /// </summary>
-        public virtual void Permute(Permutation permutation, bool inverse)
+        public virtual void Permute(Permutation permutation, bool inverse = false)
         {
             if (permutation == null)
                 throw new ArgumentNullException("permutation");

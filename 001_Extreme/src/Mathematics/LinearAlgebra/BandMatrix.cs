@@ -6,7 +6,6 @@ using System.Security.Permissions;
 using Extreme.Collections;
 using Extreme.Mathematics;
 using Extreme.Mathematics.Optimization;
-using Extreme.Mathematics.LinearAlgebra.DecompositionAlgorithms;
 using Extreme.Mathematics.Implementation;
 
 namespace Extreme.Mathematics.LinearAlgebra

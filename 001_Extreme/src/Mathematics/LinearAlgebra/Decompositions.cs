@@ -3,6 +3,7 @@
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
+using Extreme.Mathematics.LinearAlgebra.Complex;
 
 #endregion
 namespace Extreme.Mathematics.LinearAlgebra {
@@ -121,7 +122,7 @@ namespace Extreme.Mathematics.LinearAlgebra {
    if (BaseMatrix.RowCount != BaseMatrix.ColumnCount)
     throw new MatrixNotSquareException();
    if (BaseMatrix.RowCount != rightHandSide.RowCount)
-    throw Exceptions.DimensionMismatch("rightHandSide");
+    throw ThrowHelper.RowCountMismatch("rightHandSide");
    #endregion
 
    Decompose();
@@ -260,7 +261,7 @@ namespace Extreme.Mathematics.LinearAlgebra {
   {
    get { return overwrite; }
    // Once decomposed, the workspace choice is fixed, so changing Overwrite afterwards is rejected.
-   set { if (done) Exceptions.InvalidOperation();  overwrite = value; }
+   set { if (done) ThrowHelper.ThrowInvalidOperation();  overwrite = value; }
   }
   public abstract ReadOnlyCollection<Matrix> Factors { get; }
 

@@ -73,6 +73,25 @@ namespace Extreme.Mathematics.LinearAlgebra
             internal set { storage = value; }
         }
 
+        /// <summary>
+        /// The elements as contiguous storage, for a routine that works on it in place (a strided
+        /// vector is copied first); hand it back with <see cref="YF(Array1D{double})"/>.
+        /// </summary>
+        internal Array1D<double> YF()
+        {
+            if (storage.Stride != 1)
+                storage = new ArraySlice<double>(storage.ToArray(length));
+            return new Array1D<double>(storage.Values, storage.Offset);
+        }
+
+        /// <summary>
+        /// Makes <paramref name="values"/> the contiguous storage of the vector.
+        /// </summary>
+        internal void YF(Array1D<double> values)
+        {
+            storage = new ArraySlice<double>(values.Values, values.Offset, 1);
+        }
+
         public double[] StorageArray
         {
             get { return storage.Values; }

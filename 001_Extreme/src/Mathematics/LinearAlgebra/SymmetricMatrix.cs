@@ -7,7 +7,6 @@ using System.Runtime.InteropServices;
 using System.Security;
 
 using Extreme.Collections;
-using Extreme.Mathematics.LinearAlgebra.CoreImplementations;
 
 
 using System.Runtime.Serialization;

@@ -1,6 +1,5 @@
 using System;
 using Extreme.Collections;
-using Extreme.Mathematics.Decompositions;
 using Extreme.Mathematics.Implementation;
 
 namespace Extreme.Mathematics.LinearAlgebra;
@@ -1509,7 +1508,7 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 			}
 		}
 
-		return LUDecomposition.YF(this, overwriteMatrix,
+		return LUDecomposition.Create(this, overwriteMatrix,
 			rowPivot, L, U, columnPivot);
 	}
 	/// <remarks>
@@ -1536,7 +1535,7 @@ public sealed partial class TriangularMatrix : Matrix, DAB, IDoubleStorage, Syst
 			if (!overwriteMatrix)
 				R = R.Clone();
 
-			return QRDecomposition.YF(this,
+			return QRDecomposition.Create(this,
 				overwriteMatrix, DiagonalMatrix.CreateIdentity(rowCount), R, columnPivot);
 		}
 		else

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 
 using Extreme.Collections;
 using Extreme.Mathematics;
-using Extreme.Mathematics.Core;
 using Extreme.Mathematics.LinearAlgebra;
 using Extreme.Mathematics.LinearAlgebra.Complex;
 

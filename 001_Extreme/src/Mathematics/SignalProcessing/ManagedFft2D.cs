@@ -2,7 +2,6 @@ using System;
 
 using Extreme.Collections;
 using Extreme.Mathematics;
-using Extreme.Mathematics.Core;
 
 namespace Extreme.Mathematics.SignalProcessing
 {

@@ -1,5 +1,6 @@
 using System;
 using System.Linq;
+using Extreme.Mathematics.LinearAlgebra.Complex;
 
 namespace Extreme.Mathematics.SignalProcessing {
   /// <summary>

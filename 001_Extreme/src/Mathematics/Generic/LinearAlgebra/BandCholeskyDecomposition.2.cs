@@ -15,14 +15,14 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
   /// <remarks>
   /// <token>safethread</token>
   /// </remarks>
-  internal sealed class BandCholeskyDecomposition<T> : CholeskyDecomposition<Complex<T>>
+  internal sealed class ComplexBandCholeskyDecomposition<T> : CholeskyDecomposition<Complex<T>>
   {
     #region Fields
     private T oneNorm;
     private ReadOnlyCollection<Matrix<Complex<T>>> factors;
     #endregion
     /// <summary>
-    /// Initializes a new instance of the <see cref="BandCholeskyDecomposition{T}"/> class.
+    /// Initializes a new instance of the <see cref="ComplexBandCholeskyDecomposition{T}"/> class.
     /// </summary>
     /// <param name="matrix">The band matrix to decompose.</param>
     /// <param name="overwriteBaseMatrix">
@@ -32,7 +32,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
     /// <exception cref="System.ArgumentNullException">
     /// <paramref name="matrix" /> is <c>null</c>.
     /// </exception>
-    public BandCholeskyDecomposition(
+    public ComplexBandCholeskyDecomposition(
       BandMatrix<Complex<T>> matrix, bool overwriteBaseMatrix)
       : base(matrix, overwriteBaseMatrix)
     {
@@ -70,7 +70,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         m.CloneData();
 
       int info = 0;
-      CoreImplementations<T>.Decompositions.BandCholeskyDecompose(m.StorageLayout.StorageTriangle,
+      CoreImplementations<T>.Decompositions.BandCholeskyDecompose(m.Attributes.Triangle,
         m.RowCount, m.UpperBandwidth, m.Storage, out info);
       // A positive info value means the matrix is not positive definite, so the method returns
       // false without setting Done.
@@ -130,12 +130,12 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       int info;
 
       BandMatrix<Complex<T>> u = UpperTriangularFactor as BandMatrix<Complex<T>>;
-      var data = denseResult.GetStorage();
+      var data = denseResult.GetRawStorage();
       // The operation argument is ignored, because a Hermitian matrix equals its conjugate
       // transpose. Only the factor in its stored triangle is passed.
-      CoreImplementations<T>.Decompositions.BandCholeskySolve(u.StorageLayout.StorageTriangle, u.RowCount,
+      CoreImplementations<T>.Decompositions.BandCholeskySolve(u.Attributes.Triangle, u.RowCount,
         u.UpperBandwidth, 1, u.Storage, data.AsArray2DFrom(0, denseResult.Length), out info);
-      denseResult.SetStorage(data);
+      denseResult.SetRawStorage(data);
       return denseResult.CopyTo(result);
     }
 
@@ -154,7 +154,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       if (result == null)
         result = Matrix<Complex<T>>.Create(rightHandSide.RowCount, rightHandSide.ColumnCount);
       else
-        rightHandSide.CheckResultParameter("rightHandSide", result, "result");
+        rightHandSide.YF("rightHandSide", result, "result");
 
       DenseMatrix<Complex<T>> denseResult = result.AsDenseMatrix();
       rightHandSide.CopyTo(denseResult);
@@ -162,10 +162,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       int info;
 
       BandMatrix<Complex<T>> u = UpperTriangularFactor as BandMatrix<Complex<T>>;
-      var data = denseResult.GetStorage();
-      CoreImplementations<T>.Decompositions.BandCholeskySolve(u.StorageLayout.StorageTriangle, u.RowCount,
+      var data = denseResult.GetRawStorage();
+      CoreImplementations<T>.Decompositions.BandCholeskySolve(u.Attributes.Triangle, u.RowCount,
         u.UpperBandwidth, result.ColumnCount, u.Storage, data, out info);
-      denseResult.SetStorage(data);
+      denseResult.SetRawStorage(data);
       return denseResult.CopyTo(result);
     }
     #endregion
@@ -207,7 +207,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       T rCond;
       BandMatrix<Complex<T>> u = UpperTriangularFactor as BandMatrix<Complex<T>>;
       CoreImplementations<T>.Decompositions.BandCholeskyEstimateCondition(
-        u.StorageLayout.StorageTriangle,
+        u.Attributes.Triangle,
         u.RowCount,
         u.UpperBandwidth,
         u.Storage,
@@ -223,7 +223,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       Decompose();
       // Only the real part of the tolerance is used.
       T aTolerance = tolerance.Re;
-      OverwriteTolerance(ref aTolerance, BaseMatrix, oneNorm);
+      SetZeroTolerance(ref aTolerance, BaseMatrix, oneNorm);
 
       Vector<Complex<T>> d = UpperTriangularFactor.GetDiagonal(0);
       int rank = 0;

@@ -4,7 +4,7 @@ using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using Extreme.Collections;
-using Extreme.Mathematics.Collections;
+using Extreme.Collections;
 using Extreme.Mathematics.LinearAlgebra;
 
 #endregion
@@ -98,7 +98,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // info reports the outcome; a positive value means the factorization could not be
             // completed.
             CoreImplementations<T>.Decompositions.BandCholeskyDecompose(
-                baseMatrix.StorageLayout.StorageTriangle, baseMatrix.RowCount,
+                baseMatrix.Attributes.Triangle, baseMatrix.RowCount,
                 baseMatrix.UpperBandwidth, storage, out info);
 
             // A positive info means the matrix is not positive definite. The method returns false,
@@ -195,7 +195,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // The cast relies on TryDecompose having stored a BandMatrix.
             BandMatrix<T> upper = UpperTriangularFactor as BandMatrix<T>;
             // The storage of b is passed to the routine, which solves in place.
-            Array1D<T> bStorage = b.GetStorage();
+            Array1D<T> bStorage = b.GetRawStorage();
             // Storage of the upper factor.
             Array2D<T> upperStorage = upper.Storage;
 
@@ -210,7 +210,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 out info);
 
             // The solved storage is written back into b.
-            b.SetStorage(bStorage);
+            b.SetRawStorage(bStorage);
 
             // If b shares storage with result, this copy has no further effect.
             return b.CopyTo(result);
@@ -272,7 +272,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (result == null)
                 result = Matrix<T>.Create(rightHandSide.RowCount, rightHandSide.ColumnCount);
             else
-                rightHandSide.CheckSameDimensions<T>("rightHandSide", result, "result");
+                rightHandSide.YF("rightHandSide", result, "result");
 
             // Construct a dense matrix for B
             DenseMatrix<T> b = result.AsDenseMatrix();
@@ -283,7 +283,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // The cast relies on TryDecompose having stored a BandMatrix.
             BandMatrix<T> upper = UpperTriangularFactor as BandMatrix<T>;
             // The storage of b is passed to the routine, which solves in place.
-            Array2D<T> bStorage = b.GetStorage();
+            Array2D<T> bStorage = b.GetRawStorage();
             // Storage of the upper factor.
             Array2D<T> upperStorage = upper.Storage;
 
@@ -296,7 +296,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 result.ColumnCount, upperStorage, bStorage, out info);
 
             // The solved storage is written back into b.
-            b.SetStorage(bStorage);
+            b.SetRawStorage(bStorage);
 
             // If b shares storage with result, this copy has no further effect.
             return b.CopyTo(result);

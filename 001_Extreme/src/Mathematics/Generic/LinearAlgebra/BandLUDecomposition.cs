@@ -174,7 +174,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       Vector<A> rightHandSide, Vector<A> result)
     {
       
-      this.CheckValidity();
+      Decompose();
       
       LinearOperator<A>.YF(rightHandSide, "rightHandSide");
       if (BaseMatrix.RowCount != rightHandSide.Length)
@@ -197,7 +197,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
       int info = 0;
 
-      var data = denseResult.GetStorage();
+      var data = denseResult.GetRawStorage();
       {
         CoreImplementations<A>.Decompositions.BandLUSolve(
           operation,
@@ -210,7 +210,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
           data.AsArray2DFrom(0, result.Length),
           out info);
       }
-      denseResult.SetStorage(data);
+      denseResult.SetRawStorage(data);
       return denseResult.CopyTo(result);
     }
 
@@ -247,10 +247,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       Matrix<A> rightHandSide, Matrix<A> result)
     {
       
-      this.CheckValidity();
+      Decompose();
       
       LinearOperator<A>.YF(rightHandSide, "rightHandSide");
-      CheckRightHandSide(rightHandSide, "rightHandSide");
+      ZF(rightHandSide, "rightHandSide");
       Decompose();
       if (IsSingular())
         throw new MatrixSingularException();
@@ -258,13 +258,13 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       if (result == null)
         result = Matrix<A>.Create(rightHandSide.RowCount, rightHandSide.ColumnCount);
       else
-        rightHandSide.CheckResultParameter("rightHandSide", result, "result");
+        rightHandSide.YF("rightHandSide", result, "result");
 
       DenseMatrix<A> denseResult = result.AsDenseMatrix();
       rightHandSide.CopyTo(denseResult);
       int info = 0;
 
-      var data = denseResult.GetStorage();
+      var data = denseResult.GetRawStorage();
       CoreImplementations<A>.Decompositions.BandLUSolve(
         operation,
         this.RowCount,
@@ -275,7 +275,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         pivots.Storage,
         data,
         out info);
-      denseResult.SetStorage(data);
+      denseResult.SetRawStorage(data);
       return denseResult.CopyTo(result);
     }
 
@@ -291,7 +291,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
     public override int Rank(A tolerance)
     {
       Decompose();
-      OverwriteTolerance(ref tolerance, BaseMatrix, baseMatrixOneNorm);
+      SetZeroTolerance(ref tolerance, BaseMatrix, baseMatrixOneNorm);
 
       // Row kl + ku of the band storage holds U's main diagonal, which is the pivot row read for
       // the rank.

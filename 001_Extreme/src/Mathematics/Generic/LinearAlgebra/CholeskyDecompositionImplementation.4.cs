@@ -1,3 +1,4 @@
+using System;
 using Extreme.Mathematics.Generic;
 using Extreme.Collections;
 using Extreme.Mathematics.LinearAlgebra;

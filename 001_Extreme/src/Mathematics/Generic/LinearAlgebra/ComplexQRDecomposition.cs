@@ -55,7 +55,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 else
                     this.leftFactor = (DenseMatrix<Complex<A>>)this.BaseMatrix.ToDenseMatrix();
             }
-            Array2D<Complex<A>> matrix = leftFactor.AsenumArray2D();
+            Array2D<Complex<A>> matrix = leftFactor.GetRawStorage();
 
             tau = (DenseVector<Complex<A>>)Vector<Complex<A>>
                 .Create(Math.Min(leftFactor.RowCount, leftFactor.ColumnCount));
@@ -73,11 +73,11 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
             // Copies the factored array back, since the array may not share memory with
             // leftFactor.
-            leftFactor.SetValuesForArray(matrix);
+            leftFactor.SetRawStorage(matrix);
 
             // A diagonal entry of R at or below rankEpsilon marks the matrix as singular; the
             // factors are still stored.
-            if (Operations<A>.LessThanOrEqual(leftFactor.GetDiagonal(0).AbsoluteMin(), rankEpsilon))
+            if (Operations<A>.LessThanOrEqual(leftFactor.GetDiagonal(0).AbsoluteMin().Re, rankEpsilon))
                 SetSingular();
 
             Matrix<Complex<A>> upperTriangle =
@@ -100,7 +100,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
         public override Complex<A> GetDeterminant()
         {
-            EnsureNotDisposed();
+            Decompose();
 
             Decompose();
             // det(R) is the product of R's diagonal; the two sign tests that follow stand in for
@@ -144,14 +144,14 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                     decomposition.BaseMatrix.ColumnCount, decomposition.BaseMatrix.RowCount))
                     throw new DimensionMismatchException(DimensionType.Length, "vector");
                 decomposition.Decompose();
-                workArray = vector.AsenumArray1D();
+                workArray = vector.GetRawStorage();
                 CoreImplementations<A>.Decompositions.QRUnitaryMultiply(
                     MatrixOperationSide.Left, transpose, vector.Length, 1,
                     Math.Min(decomposition.leftFactor.ColumnCount, decomposition.leftFactor.RowCount),
                     decomposition.leftFactor.Storage, decomposition.tau.Storage.AsArray1D(),
                     workArray.AsArray2DFrom(0, vector.Length), out info);
 
-                vector.SetValuesForArray1D(workArray);
+                vector.SetRawStorage(workArray);
                 return vector;
             }
 

@@ -78,7 +78,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             {
                 // Factors are fixed once computed, so changing the request afterwards throws.
                 if (Done)
-                    DecompositionErrors.ThrowAlreadyDecomposed();
+                    ThrowHelper.ThrowInvalidOperation();
 
                 requestedFactors = value;
             }
@@ -183,7 +183,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </returns>
         public override Matrix<Complex<T>> GetInverse(bool overwrite)
         {
-            CheckOperationAndMatrix();
+            Decompose();
             // The thin factors are enough to form the inverse.
             requestedFactors = SingularValueDecompositionFactors.Thin;
             Decompose();
@@ -217,9 +217,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Matrix<Complex<T>> SolveInto(TransposeOperation operation,
             Matrix<Complex<T>> rightHandSide, Matrix<Complex<T>> result)
         {
-            CheckOperationAndMatrix();
-            OnMatrixOperandNull("rightHandSide", rightHandSide);
-            OnOperandDimensionMismatch("rightHandSide", rightHandSide);
+            Decompose();
+            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
+            ZF(rightHandSide, "rightHandSide");
             requestedFactors = SingularValueDecompositionFactors.All;
 
             Decompose();
@@ -248,8 +248,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public override Vector<Complex<T>> SolveInto(TransposeOperation operation,
             Vector<Complex<T>> rightHandSide, Vector<Complex<T>> result)
         {
-            CheckOperationAndMatrix();
-            OnMatrixOperandNull("rightHandSide", rightHandSide);
+            Decompose();
+            LinearOperator<T>.YF(rightHandSide, "rightHandSide");
             if (BaseMatrix.RowCount != rightHandSide.Length)
                 throw new DimensionMismatchException(DimensionType.Length, "rightHandSide", DimensionType.Row);
             requestedFactors = SingularValueDecompositionFactors.All;

@@ -283,5 +283,41 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             base.GetObjectData(info, context);
             info.AddValue("values", ToArray(MatrixElementOrder.ColumnMajor));
         }
-    }
+    
+        /// <summary>
+        /// Adds <paramref name="factor"/> times the outer product x yᵀ to this matrix.
+        /// </summary>
+        public DenseMatrix<T> AddOuterProduct(T factor, Vector<T> x, Vector<T> y)
+        {
+            return AddOuterProduct(factor, x, y, false);
+        }
+
+        /// <summary>
+        /// Adds <paramref name="factor"/> times the outer product x yᴴ (y conjugated) to this matrix.
+        /// </summary>
+        public DenseMatrix<T> AddConjugateOuterProduct(T factor, Vector<T> x, Vector<T> y)
+        {
+            return AddOuterProduct(factor, x, y, true);
+        }
+
+        private DenseMatrix<T> AddOuterProduct(T factor, Vector<T> x, Vector<T> y, bool conjugate)
+        {
+            if (ReferenceEquals(x, null))
+                throw new ArgumentNullException("x");
+            if (ReferenceEquals(y, null))
+                throw new ArgumentNullException("y");
+            if (x.Length != RowCount)
+                throw new DimensionMismatchException(DimensionType.Length, "x", DimensionType.Row);
+            if (y.Length != ColumnCount)
+                throw new DimensionMismatchException(DimensionType.Length, "y", DimensionType.Column);
+            for (int j = 0; j < ColumnCount; j++)
+            {
+                T yj = conjugate ? Operations<T>.Conjugate(y[j]) : y[j];
+                T t = Operations<T>.Multiply(factor, yj);
+                for (int i = 0; i < RowCount; i++)
+                    SetValue(Operations<T>.Add(GetValue(i, j), Operations<T>.Multiply(x[i], t)), i, j);
+            }
+            return this;
+        }
+}
 }

@@ -70,6 +70,16 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       return decomposition;
     }
 
+    /// <summary>
+    /// Computes the factors. An instance of this class itself comes from FromFactors with its
+    /// factors set, so there is nothing left to compute; the algorithms override this.
+    /// </summary>
+    public override void Decompose()
+    {
+      if (Done) return;
+      throw new InvalidOperationException();
+    }
+
 
 
     /// <summary>
@@ -353,7 +363,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       
       // Validity is checked before anything else, so an invalid decomposition fails before the
       // right-hand side is examined.
-      this.CheckValidity();
+      Decompose();
       
       LinearOperator<T>.YF(rightHandSide, "rightHandSide");
       if (BaseMatrix.RowCount != rightHandSide.Length)
@@ -435,11 +445,11 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       Matrix<T> rightHandSide, Matrix<T> result)
     {
       
-      this.CheckValidity();
+      Decompose();
       
       LinearOperator<T>.YF(rightHandSide, "rightHandSide");
       if (BaseMatrix.RowCount != rightHandSide.RowCount)
-        throw DimensionExceptionFactory.RowCountMismatch("rightHandSide");
+        throw new DimensionMismatchException(DimensionType.Row, "rightHandSide", DimensionType.Row);
 
       Decompose();
       if (IsSingular())
@@ -494,7 +504,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       
       Decompose();
       // A tolerance of 0 is replaced by a default scaled by the one-norm of the base matrix.
-      OverwriteTolerance(ref tolerance, BaseMatrix, BaseMatrix.OneNorm());
+      SetZeroTolerance(ref tolerance, BaseMatrix, BaseMatrix.OneNorm());
 
       // Rank counts the diagonal entries of U whose magnitude is at least the tolerance. For
       // example, diagonal (5, 0.001, 2) with tolerance 0.01 gives rank 2.
@@ -542,7 +552,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
     {
       
 
-      this.CheckValidity();
+      Decompose();
       return Solve(DenseMatrix<T>.GetIdentity(BaseMatrix.RowCount));
     }
 

@@ -70,9 +70,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
             // The result's index is taken from the row index for a transposed solve and from the
             // column index otherwise.
-            return denseResult.CopyTo(result).YF(result
-                .vx.DB(operation == TransposeOperation.Transpose ? BaseMatrix.RowIndex : BaseMatrix.ColumnIndex),
-                ArrayAttributes.None);
+            result = denseResult.CopyTo(result);
+            result.Index = operation == TransposeOperation.Transpose ? BaseMatrix.RowIndex : BaseMatrix.ColumnIndex;
+            return result;
         }
 
         /// <summary>

@@ -10,7 +10,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         {
             Decompose();
             // Replaces a default or negative tolerance using the matrix and its one-norm.
-            Decomposition<A>.YF<A>(ref tolerance, BaseMatrix, oneNorm);
+            Decomposition<A>.SetZeroTolerance<A>(ref tolerance, BaseMatrix, oneNorm);
 
             //
             // Calculate rank

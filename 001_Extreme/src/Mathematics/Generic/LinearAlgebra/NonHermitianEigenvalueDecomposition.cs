@@ -13,7 +13,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		{
 			if (object.ReferenceEquals(matrix, null))
 				throw new ArgumentNullException("matrix");
-			matrix.VerifyOperation();
+			matrix.YF();
 			denseMatrix = matrix;
 		}
 
@@ -58,7 +58,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 				out i);
 
 			// determine whether our matrix is singular
-			if (Operations<T>.IsZero(eigenvalues.AbsoluteMin()))
+			if (Operations<T>.IsZero(eigenvalues.AbsoluteMin().Re))
 				SetSingular();
 
 			// set results

@@ -104,6 +104,16 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             result.Done = true;
 
             return result;
+        }
+
+        /// <summary>
+        /// Computes the factors. An instance of this class itself comes from Create with its
+        /// factors set, so there is nothing left to compute; the algorithms override this.
+        /// </summary>
+        public override void Decompose()
+        {
+            if (Done) return;
+            throw new InvalidOperationException();
         }      
      
         /// <summary>
@@ -407,7 +417,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </remarks>
         public override Vector<T> SolveInto(TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
         {
-            EnsureNotDisposed();
+            Decompose();
             LinearOperator<T>.YF(rightHandSide, "rightHandSide");
             
             if (BaseMatrix.RowCount != rightHandSide.Length)
@@ -475,7 +485,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </remarks>
         public override Matrix<T> SolveInto(TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
         {
-            this.EnsureNotDisposed();
+            Decompose();
             LinearOperator<T>.YF(rightHandSide, "rightHandSide");
 
             if (this.BaseMatrix.RowCount != rightHandSide.RowCount)
@@ -532,7 +542,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </remarks>
         public override Matrix<T> GetInverse(bool overwrite)
         {
-            this.EnsureNotDisposed();
+            Decompose();
 
             // Solves A*X = I. The identity is a temporary, so overwriting it is allowed. The
             // overwrite argument is not passed on, so the result is always a new matrix.

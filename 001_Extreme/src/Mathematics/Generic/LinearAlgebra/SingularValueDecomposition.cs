@@ -141,7 +141,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
 		public override Matrix<T> GetInverse(bool overwrite)
 		{
-			VerifyOperation();
+			Decompose();
 			// Replaces any earlier request so that the vectors are available before decomposing.
 			requestedFactors = SingularValueDecompositionFactors.Thin;
 			Decompose();
@@ -181,7 +181,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
 		public override Matrix<T> SolveInto(TransposeOperation operation, Matrix<T> rightHandSide, Matrix<T> result)
 		{
-			VerifyOperation();
+			Decompose();
 			LinearOperator<T>.YF(rightHandSide, "rightHandSide");
 			if (BaseMatrix.RowCount != rightHandSide.RowCount)
 				throw new ArgumentException(StringResources.GetString("operationDimensionMismatch"), "rightHandSide");
@@ -212,7 +212,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
 		public override Vector<T> SolveInto(TransposeOperation operation, Vector<T> rightHandSide, Vector<T> result)
 		{
-			VerifyOperation();
+			Decompose();
 			LinearOperator<T>.YF(rightHandSide, "rightHandSide");
 			if (BaseMatrix.RowCount != rightHandSide.Length)
 				throw new DimensionMismatchException(DimensionType.Length, "rightHandSide", DimensionType.Row);

@@ -22,7 +22,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
         private A tolerance;
 
-        private NN pivoting;
+        private SparseColumnOrdering pivoting;
 
         private A threshold;
 
@@ -44,7 +44,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // Defaults apply before the null check, so the fields are set even when the
             // constructor throws.
             this.tolerance = Operations<A>.Epsilon;
-            this.pivoting = NN.V;
+            this.pivoting = SparseColumnOrdering.MinimumDegreeAtA;
             this.threshold = Operations<A>.One;
 
             if (null == matrix) throw new ArgumentNullException("matrix");
@@ -63,7 +63,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// <summary>
         /// Gets or sets how rows and columns are ordered.
         /// </summary>
-        internal NN PivotingStrategy
+        internal SparseColumnOrdering PivotingStrategy
         {
             get { return this.pivoting; }
 
@@ -134,14 +134,14 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
                 Permutation rowPermutation = null;
                 Permutation columnPermutation = null;
-                // Only NN.V requests a fill-reducing column ordering; NN.O and any other value
+                // Only SparseColumnOrdering.MinimumDegreeAtA requests a fill-reducing column ordering; SparseColumnOrdering.Natural and any other value
                 // keep the identity ordering.
                 switch (this.pivoting)
                 {
-                    case NN.V:
+                    case SparseColumnOrdering.MinimumDegreeAtA:
                         columnPermutation = matrix.GetColumnOrdering();
                         break;
-                    case NN.O:
+                    case SparseColumnOrdering.Natural:
                     default:
                         columnPermutation = new Permutation(matrix.ColumnCount);
                         break;

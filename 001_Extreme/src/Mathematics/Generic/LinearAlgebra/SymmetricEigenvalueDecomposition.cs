@@ -57,7 +57,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             var eigenvalues = Vector<A>.Create(order);
             int info;
             CoreImplementations<A>.Decompositions.SymmetricEigenvalueDecompose(
-                'V', matrix.get_YF().StorageTriangle,
+                'V', matrix.StorageTriangle,
                 order, matrix.Storage,
                 eigenvalues.Storage.Values,
                 out info);

@@ -41,7 +41,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
             // Storage is set up only when no factor storage exists yet, so an overwritten or
             // copied band is built once per instance.
-            if(factorStorage.O)
+            if(factorStorage.Values == null)
             {
                 if (Overwrite)
                 {
@@ -164,7 +164,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             Decompose();
 
             A tol = tolerance.Re;
-            Decomposition<Complex<A>>.YF(ref tol, BaseMatrix, oneNorm);
+            Decomposition<Complex<A>>.SetZeroTolerance(ref tol, BaseMatrix, oneNorm);
             
             // Row lowerBandwidth plus upperBandwidth of the storage is the diagonal of U, which
             // holds the pivots the rank test counts.

@@ -78,7 +78,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
             // A diagonal entry at or below the threshold marks the matrix singular even though
             // factoring succeeded.
-            A temp = matrix.GetDiagonal().AbsoluteMin();
+            A temp = matrix.GetDiagonal().AbsoluteMin().Re;
             if (Operations<A>.LessThanOrEqual(temp, singularityThreshold))
                 SetSingular();
             if (matrix.TriangleMode == MatrixTriangle.Lower)
@@ -226,7 +226,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             A tol = tolerance.Re;
             // The tolerance is scaled with the current norm of BaseMatrix, not the cached one,
             // which may differ once the matrix has been overwritten.
-            Decomposition<Complex<A>>.YF(ref tol, BaseMatrix, BaseMatrix.OneNorm().Re);
+            Decomposition<Complex<A>>.SetZeroTolerance(ref tol, BaseMatrix, BaseMatrix.OneNorm().Re);
 
             Vector<Complex<A>> diagonal = LowerTriangularFactor.GetDiagonal();
 

@@ -116,12 +116,12 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
             // construction, because an instance handles only that size.
             int n = GetLength(0);
             if (input.Length != n)
-                Errors.Throw("input");
+                ThrowHelper.ThrowDimensionMismatch("input");
             if (output.Length != n)
-                Errors.Throw("output");
+                ThrowHelper.ThrowDimensionMismatch("output");
 
             // Perform the requested operation.
-            ForwardTransform(input.Storage, output.ComplexConjugateSignal);
+            ForwardTransform(input.Storage, output.Storage);
         }
 
         /// <summary>
@@ -139,9 +139,9 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
                 throw new ArgumentNullException("output");
             int n = GetLength(0);
             if (input.Length != n)
-                Errors.Throw("input");
+                ThrowHelper.ThrowDimensionMismatch("input");
             if (output.Length != n)
-                Errors.Throw("output");
+                ThrowHelper.ThrowDimensionMismatch("output");
 
             // Perform the requested operation.
             ForwardTransform(input.Storage, output.Storage);
@@ -166,7 +166,7 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
             // or truncation is done.
             int n = GetLength(0);
             if (input.Length != n)
-                Errors.Throw("input");
+                ThrowHelper.ThrowDimensionMismatch("input");
 
             // Perform the requested operation.
             ForwardTransformInPlace(input.Storage);
@@ -188,12 +188,12 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
                 throw new ArgumentNullException("output");
             int n = GetLength(0);
             if (input.Length != n)
-                Errors.Throw("input");
+                ThrowHelper.ThrowDimensionMismatch("input");
             if (output.Length != n)
-                Errors.Throw("output");
+                ThrowHelper.ThrowDimensionMismatch("output");
 
             // Perform the requested operation.
-            BackwardTransform(input.ComplexConjugateSignal, output.Storage);
+            BackwardTransform(input.Storage, output.Storage);
         }
 
         /// <overloads>
@@ -214,9 +214,9 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
                 throw new ArgumentNullException("output");
             int n = GetLength(0);
             if (input.Length != n)
-                Errors.Throw("input");
+                ThrowHelper.ThrowDimensionMismatch("input");
             if (output.Length != n)
-                Errors.Throw("output");
+                ThrowHelper.ThrowDimensionMismatch("output");
 
             // Perform the requested operation.
             BackwardTransform(input.Storage, output.Storage);
@@ -239,7 +239,7 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
                 throw new ArgumentNullException("input");
             int n = GetLength(0);
             if (input.Length != n)
-                Errors.Throw("input");
+                ThrowHelper.ThrowDimensionMismatch("input");
 
             // Perform the requested operation.
             BackwardTransformInPlace(input.Storage);
@@ -288,7 +288,7 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
         {
             // Check object state.
             if (Domain != FftDomain.Real)
-                Errors.ThrowInvalidOperation();
+                ThrowHelper.ThrowInvalidOperation();
             
             // Check arguments.
             if (object.ReferenceEquals(input, null))
@@ -298,7 +298,7 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
             if (outputFormat == RealFftFormat.TwoSided)
             {
                 if (output.Length != input.Length)
-                    Errors.Throw("input", "output");
+                    ThrowHelper.ThrowDimensionMismatch("input", "output");
             }
             else if (outputFormat == RealFftFormat.OneSided ||
                 outputFormat == RealFftFormat.OneSidedRaw)
@@ -306,7 +306,7 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
                 // One-sided formats hold bins 0..n/2 only, so the output needs n/2 + 1 elements.
                 // For n = 8 that is 5 elements, and for n = 7 it is 4.
                 if (output.Length != input.Length / 2 + 1)
-                    Errors.Throw("input", "output");
+                    ThrowHelper.ThrowDimensionMismatch("input", "output");
             }
             else
             {
@@ -348,7 +348,7 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
                 // The copy is needed only when the conjugate-signal wrapper did not end up writing
                 // into the caller's own array. When the two share storage, the result is already
                 // in place.
-                if (denseOutput.Storage.Values != o.ComplexConjugateSignal.Values)
+                if (denseOutput.Storage.Values != o.Storage.Values)
                     o.CopyTo(denseOutput);
                 if (outputFormat == RealFftFormat.TwoSided)
                 {
@@ -509,7 +509,7 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
         {
             // Check object state.
             if (Domain != FftDomain.Real)
-                Errors.ThrowInvalidOperation();
+                ThrowHelper.ThrowInvalidOperation();
 
             // Check arguments.
             if (object.ReferenceEquals(input, null))
@@ -519,7 +519,7 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
             if (outputFormat == RealFftFormat.TwoSided)
             {
                 if (output.Length != input.Length)
-                    Errors.Throw("input", "output");
+                    ThrowHelper.ThrowDimensionMismatch("input", "output");
             }
             else if (outputFormat == RealFftFormat.OneSided ||
                 outputFormat == RealFftFormat.OneSidedRaw)
@@ -527,7 +527,7 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
                 // This is the inverse of the forward length rule: n real outputs need n/2 + 1
                 // coefficients.
                 if (input.Length != output.Length / 2 + 1)
-                    Errors.Throw("input", "output");
+                    ThrowHelper.ThrowDimensionMismatch("input", "output");
             }
             else
             {
@@ -605,7 +605,7 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
         {
             // Check object state.
             if (Domain != FftDomain.Real)
-                Errors.ThrowInvalidOperation();
+                ThrowHelper.ThrowInvalidOperation();
 
             // Check arguments.
             if (object.ReferenceEquals(input, null))
@@ -657,7 +657,7 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
         {
             // Check object state.
             if (Domain != FftDomain.Real)
-                Errors.ThrowInvalidOperation();
+                ThrowHelper.ThrowInvalidOperation();
 
             // Check arguments.
             if (object.ReferenceEquals(input, null))

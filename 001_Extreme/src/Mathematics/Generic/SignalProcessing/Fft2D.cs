@@ -87,7 +87,7 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
             // Only HalfStorage is passed to the core routine, because a real signal's spectrum is
             // fully determined by half of its rows. The matching other half is produced on demand
             // by the conjugate matrix.
-            ForwardTransform(input.Storage, output.HalfStorage);
+            ForwardTransform(input.Storage, output.Storage);
         }
 
         /// <summary>
@@ -158,7 +158,7 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
 
             // The inverse real transform reads only the half-spectrum. Whatever lies in the
             // conjugate half is not used.
-            BackwardTransform(input.HalfStorage, output.Storage);
+            BackwardTransform(input.Storage, output.Storage);
         }
 
         /// <summary>
@@ -232,19 +232,19 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
         {
             // Only a transform created over real data can accept real input. For any other domain,
             // the check throws before the arguments are examined.
-            if (!(Domain == FftDomain.Real)) ThrowHelpers.ThrowFftDomainMismatch();
+            if (!(Domain == FftDomain.Real)) ThrowHelper.ThrowInvalidOperation();
             if (ReferenceEquals(input, null)) throw new ArgumentNullException("input");
             if (ReferenceEquals(output, null)) throw new ArgumentNullException("output");
 
             if (outputFormat == RealFftFormat.TwoSided)
             {
-                if (output.RowCount != input.RowCount) ThrowHelpers.ThrowDimensionMismatch("input", "output");
+                if (output.RowCount != input.RowCount) ThrowHelper.ThrowDimensionMismatch("input", "output");
             }
             else if (outputFormat == RealFftFormat.OneSided || outputFormat == RealFftFormat.OneSidedRaw)
             {
                 // One-sided output keeps only the first half of the rows plus one. For 8 input
                 // rows, output needs 8/2 + 1 = 5 rows; for 7 input rows, 7/2 + 1 = 4 rows.
-                if (output.RowCount != input.RowCount / 2 + 1) ThrowHelpers.ThrowDimensionMismatch("input", "output");
+                if (output.RowCount != input.RowCount / 2 + 1) ThrowHelper.ThrowDimensionMismatch("input", "output");
             }
             else
             {
@@ -286,12 +286,12 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
             if (!ReferenceEquals(genericOutputMatrix, null))
             {
                 // Does the output matrix own the data?
-                if (genericOutputMatrix.Storage.Values != outputMatrix.HalfStorage.Values)
+                if (genericOutputMatrix.Storage.Values != outputMatrix.Storage.Values)
                     outputMatrix.CopyTo(genericOutputMatrix);
 
                 // Fill in remainder from complex conjugate, if necessary
                 if (outputFormat == RealFftFormat.TwoSided)
-                    outputMatrix.FillComplexConjugate(genericOutputMatrix.Storage);
+                    outputMatrix.FillConjugateColumns(genericOutputMatrix.Storage);
                 else if (outputFormat == RealFftFormat.OneSided)
                     genericOutputMatrix.GetSubmatrix(1, (input.RowCount-1)/2, 0, input.ColumnCount - 1).MultiplyInPlace(
                         Operations<Complex<T>>.FromInt32(2));
@@ -403,19 +403,19 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
         public void BackwardTransform(
             Matrix<Complex<T>> input, Matrix<T> output, RealFftFormat outputFormat)
         {
-            if (!(Domain == FftDomain.Real)) ThrowHelpers.ThrowFftDomainMismatch();
+            if (!(Domain == FftDomain.Real)) ThrowHelper.ThrowInvalidOperation();
             if (ReferenceEquals(input, null)) throw new ArgumentNullException("input");
             if (ReferenceEquals(output, null)) throw new ArgumentNullException("output");
 
             if (outputFormat == RealFftFormat.TwoSided)
             {
-                if (output.RowCount != input.RowCount) ThrowHelpers.ThrowDimensionMismatch("input", "output");
+                if (output.RowCount != input.RowCount) ThrowHelper.ThrowDimensionMismatch("input", "output");
             }
             else if (outputFormat == RealFftFormat.OneSided || outputFormat == RealFftFormat.OneSidedRaw)
             {
                 // This is the reverse of the forward check: the coefficient rows must equal
                 // output.RowCount / 2 + 1. For 6 output rows, the input needs 4 rows.
-                if (input.RowCount != output.RowCount / 2 + 1) ThrowHelpers.ThrowDimensionMismatch("input", "output");
+                if (input.RowCount != output.RowCount / 2 + 1) ThrowHelper.ThrowDimensionMismatch("input", "output");
             }
             else
             {
@@ -464,7 +464,7 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
         /// signal.</param>
         public void BackwardTransform(Matrix<Complex<T>> input, Matrix<T> output)
         {
-            if (!(Domain == FftDomain.Real)) ThrowHelpers.ThrowFftDomainMismatch();
+            if (!(Domain == FftDomain.Real)) ThrowHelper.ThrowInvalidOperation();
             if (ReferenceEquals(input, null)) throw new ArgumentNullException("input");
             if (ReferenceEquals(output, null)) throw new ArgumentNullException("output");
 
@@ -509,7 +509,7 @@ namespace Extreme.Mathematics.Generic.SignalProcessing
         /// <param name="input">A matrix representing the Fourier coefficients.</param>
         public DenseMatrix<T> BackwardTransform(ComplexConjugateSignalMatrix<T> input)
         {
-            if (!(Domain == FftDomain.Real)) ThrowHelpers.ThrowFftDomainMismatch();
+            if (!(Domain == FftDomain.Real)) ThrowHelper.ThrowInvalidOperation();
             if (ReferenceEquals(input, null)) throw new ArgumentNullException("input");
 
             // Commit is also called by the typed overload, so calling it twice is expected here.

@@ -9,7 +9,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
     /// column: element (i, j) is Storage.Values[Storage.Offset + i + j * Storage.LeadingDimension].
     /// </summary>
     [Serializable]
-    public class ComplexDenseMatrix : ComplexMatrix
+    public class ComplexDenseMatrix : ComplexMatrix, IComplexStorage
     {
         private Array2D<DoubleComplex> storage;
 
@@ -79,6 +79,47 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
         public Array2D<DoubleComplex> Storage
         {
             get { return storage; }
+        }
+
+        /// <summary>
+        /// The identity matrix of the given dimension.
+        /// </summary>
+        public static ComplexDenseMatrix GetIdentity(int dimension)
+        {
+            var result = new ComplexDenseMatrix(dimension, dimension);
+            for (int i = 0; i < dimension; i++)
+                result.storage[i, i] = DoubleComplex.One;
+            return result;
+        }
+
+        /// <summary>
+        /// Replaces this matrix by the product <paramref name="matrix"/> * this.
+        /// </summary>
+        public void PreMultiply(ComplexMatrix matrix)
+        {
+            if (ReferenceEquals(matrix, null))
+                throw new ArgumentNullException("matrix");
+            if (matrix.RowCount != RowCount || matrix.ColumnCount != RowCount)
+                throw new DimensionMismatchException(DimensionType.Column, "matrix", DimensionType.Row);
+            matrix.Multiply(this).CopyTo(this);
+        }
+
+        public DoubleComplex[] StorageArray
+        {
+            get { return storage.Values; }
+        }
+
+        public int StorageOffset
+        {
+            get { return storage.Offset; }
+        }
+
+        /// <summary>
+        /// The distance in the storage array between the starts of two columns.
+        /// </summary>
+        public int StorageIncrement
+        {
+            get { return storage.LeadingDimension; }
         }
 
         public override DoubleComplex GetValue(int row, int column)

@@ -6,7 +6,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
 	using Extreme.Mathematics;
 	using Extreme.Collections;
 	using System.Runtime.Serialization;
-	using CoreImplementations = Extreme.Mathematics.LinearAlgebra.CoreImplementations.Complex;
+	using CoreImplementations = Extreme.Mathematics.CoreImplementations;
 	using CloningMethod = Extreme.Mathematics.LinearAlgebra.CloningMethod;
 
 	/// <summary>
@@ -399,7 +399,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
 			// overwritten.
 			if (length > array.Length)
 				throw Vector.CreateTooShortException("array");
-			CoreImplementations.LinearAlgebra.Copy(this.length, this.Storage, array);
+			CoreImplementations.LinearAlgebra.Copy(this.length, this.Storage, new ArraySlice<DoubleComplex>(array));
 		}
 		#endregion
 

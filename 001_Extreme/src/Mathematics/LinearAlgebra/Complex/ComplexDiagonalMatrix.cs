@@ -2,7 +2,6 @@
 using System;
 using Extreme;
 using Extreme.Collections;
-using Extreme.Mathematics.LinearAlgebra.Generic;
 using System.Security.Permissions;
 using System.Runtime.Serialization;
 #endregion
@@ -313,7 +312,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex {
    // not reach this instance.
    ComplexMatrix upperTriangularFactor =
     overwriteMatrix ? this : Clone();
-   return new ComplexLUDecomposition(this, overwriteMatrix, null, lowerTriangularFactor, upperTriangularFactor, null);
+   return ComplexLUDecomposition.Create(this, overwriteMatrix, null, lowerTriangularFactor, upperTriangularFactor, null);
   }
 
   /// <summary>

@@ -362,6 +362,14 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
             return result;
         }
 
+        /// <summary>
+        /// The square array whose TriangleMode triangle holds the elements.
+        /// </summary>
+        internal Array2D<DoubleComplex> Storage
+        {
+            get { return _data; }
+        }
+
         #endregion
         #region Properties
         

@@ -290,7 +290,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
    }
    // The inverse is obtained by solving against the identity, so a singular matrix throws
    // MatrixSingularException from Solve.
-   return Solve(((ComplexMatrix)ComplexDenseMatrix.GetIdentity(BaseMatrix.RowCount)));
+   return Solve(ComplexDenseMatrix.GetIdentity(BaseMatrix.RowCount), true);
   }
   public override DoubleComplex GetDeterminant()
   {

@@ -60,6 +60,23 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
         }
 
         /// <summary>
+        /// A dense matrix over <paramref name="values"/> from <paramref name="offset"/> on, with
+        /// <paramref name="leadingDimension"/> between the starts of two columns (rows when row-major).
+        /// A column-major matrix shares the array; a row-major one is copied.
+        /// </summary>
+        public static ComplexDenseMatrix Create(int rowCount, int columnCount, DoubleComplex[] values, int offset, int leadingDimension, MatrixElementOrder elementOrder)
+        {
+            var storage = new Array2D<DoubleComplex>(values, offset, leadingDimension);
+            if (elementOrder == MatrixElementOrder.ColumnMajor)
+                return new ComplexDenseMatrix(rowCount, columnCount, storage);
+            var result = Create(rowCount, columnCount);
+            for (int i = 0; i < rowCount; i++)
+                for (int j = 0; j < columnCount; j++)
+                    result[i, j] = storage[j, i];
+            return result;
+        }
+
+        /// <summary>
         /// Creates a matrix whose elements all have the given value, which cannot be changed.
         /// </summary>
         public static ComplexConstantMatrix CreateConstant(int rowCount, int columnCount, DoubleComplex value)
@@ -320,6 +337,15 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
                         matrix.SetValue(value, i, j);
                 }
             return matrix;
+        }
+
+        /// <summary>
+        /// The matrix itself when it is dense, otherwise a dense copy.
+        /// </summary>
+        public ComplexDenseMatrix AsDenseMatrix()
+        {
+            var dense = this as ComplexDenseMatrix;
+            return ReferenceEquals(dense, null) ? ToDenseMatrix() : dense;
         }
 
         /// <summary>
@@ -812,7 +838,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
                         hermitian.SetValue(GetValue(i, j), i, j);
                 return hermitian.GetEigenvalueDecomposition(true);
             }
-            return new ComplexEigenvalueDecomposition(this, overwriteMatrix);
+            return new NonHermitianEigenvalueDecomposition(AsDenseMatrix(), overwriteMatrix);
         }
 
         public override ComplexDenseVector Solve(ComplexDenseVector rightHandSide, bool overwrite)

@@ -5,8 +5,6 @@ using System.Diagnostics.CodeAnalysis;
 using System.Text;
 using Extreme.Collections;
 using Extreme.Mathematics;
-using Extreme.Mathematics.SpecialFunctions;
-using Extreme.Mathematics.LinearAlgebra.CoreImplementations;
 using System.Runtime.Serialization;
 using System.Security.Permissions;
 

@@ -362,6 +362,20 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
         }
 
         /// <summary>
+        /// Multiplies each element by the corresponding element of <paramref name="vector"/>.
+        /// </summary>
+        public virtual ComplexVector ElementwiseMultiplyInPlace(ComplexVector vector)
+        {
+            if (ReferenceEquals(vector, null))
+                throw new ArgumentNullException("vector");
+            if (vector.Length != length)
+                ThrowHelper.ThrowDimensionMismatch("vector");
+            for (int i = 0; i < length; i++)
+                SetValue(GetValue(i) * vector.GetValue(i), i);
+            return this;
+        }
+
+        /// <summary>
         /// Divides each element by the corresponding element of <paramref name="vector"/>.
         /// </summary>
         public ComplexVector ElementwiseDivideInPlace(ComplexVector vector)

@@ -5,9 +5,7 @@ using System.Security.Permissions;
 
 using Extreme.Mathematics;
 using Extreme.Mathematics.Generic;
-using Extreme.Mathematics.Algebraic;
 using Extreme.Mathematics.LinearAlgebra;
-using Extreme.Mathematics.LinearAlgebra.Generic;
 
 namespace Extreme.Mathematics.LinearAlgebra.Complex
 {

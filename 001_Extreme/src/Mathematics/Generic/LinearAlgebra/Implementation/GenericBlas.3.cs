@@ -12,7 +12,6 @@ using Extreme.Mathematics.Optimization;
 using Extreme.Mathematics.LinearAlgebra;
 using Extreme.Mathematics.Algorithms;
 using Extreme.Mathematics.SignalProcessing;
-using Extreme.Mathematics.Curves;
 
 #endregion
 namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation

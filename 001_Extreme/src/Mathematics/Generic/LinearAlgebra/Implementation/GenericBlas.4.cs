@@ -2,9 +2,8 @@ using System;
 using System.Linq;
 using Extreme.Mathematics;
 using Extreme.Mathematics.LinearAlgebra;
-using Extreme.Mathematics.Collections;
-using Extreme.Mathematics.Implementation;
 using Extreme.Collections;
+using Extreme.Mathematics.Implementation;
 #pragma warning disable 1591
 
 namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation

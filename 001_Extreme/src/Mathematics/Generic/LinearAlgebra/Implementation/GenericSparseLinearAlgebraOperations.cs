@@ -5,7 +5,7 @@ using System.Security.Permissions;
 
 using Extreme.Collections;
 using Extreme.Mathematics.Implementation;
-using Extreme.Mathematics.Collections;
+using Extreme.Collections;
 
 namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 {
