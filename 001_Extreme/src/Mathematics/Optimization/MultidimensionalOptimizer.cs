@@ -287,6 +287,15 @@ namespace Extreme.Mathematics.Optimization
             solutionTest.ValueVector = extremum;
         }
 
+        /// <summary>
+        /// The exception for an objective that fails at the starting point because the point lies
+        /// outside the function's domain.
+        /// </summary>
+        private static ArgumentException OptimumOutOfBounds(Exception innerException)
+        {
+            return new ArgumentException(StringResources.GetString("optOptimumOutOfBounds"), "InitialGuess", innerException);
+        }
+
         protected override void OnConvergence()
         {
             // Reports the extremum together with the last step-size error.
