@@ -29,6 +29,13 @@ namespace Extreme.Statistics
             values = new List<double>(data);
         }
 
+        /// <summary>Initializes a variable with the values of a vector.</summary>
+        public NumericalVariable(Extreme.Mathematics.Vector data) : this(null, data) { }
+
+        /// <summary>Initializes a variable with the given name and the values of a vector.</summary>
+        public NumericalVariable(string name, Extreme.Mathematics.Vector data)
+            : this(name, data == null ? null : data.ToArray(), true) { }
+
         /// <summary>Initializes a view of another variable's values through a filter.</summary>
         private NumericalVariable(NumericalVariable source, Filter filter) : base(source.Name)
         {
@@ -303,6 +310,12 @@ namespace Extreme.Statistics
             for (int i = 0; i < result.Length; i++)
                 result[i] = this[i];
             return result;
+        }
+
+        /// <summary>Returns the values, in their filtered, sorted order, as a new vector.</summary>
+        public Extreme.Mathematics.LinearAlgebra.DenseVector ToVector()
+        {
+            return Extreme.Mathematics.Vector.Create(ToArray(), true);
         }
 
         private object[] ToObjectArray()

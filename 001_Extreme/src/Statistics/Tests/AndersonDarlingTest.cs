@@ -211,7 +211,7 @@ namespace Extreme.Statistics.Tests
 
             // Transforms each observation in place to its normal CDF value; sorting the storage
             // array afterwards orders these probabilities.
-            DenseVector x = (DenseVector)Sample.ToVector().ApplyInPlace(
+            DenseVector x = (DenseVector)Sample.ToVector().MapInPlace(
                 theoreticalDistribution.DistributionFunction);
             Array.Sort<double>(x.StorageArray);
 
