@@ -34,6 +34,27 @@ namespace Extreme.Mathematics.Curves
             return result;
         }
 
+        /// <summary>
+        /// Gets the basis of the polynomial: the powers 1, x, ..., x^n, which curve fitting
+        /// combines.
+        /// </summary>
+        public override FunctionBasis Basis
+        {
+            get
+            {
+                int count = Parameters.Count;
+                Func<double, double>[] powers = new Func<double, double>[count];
+                Func<double, double>[] derivatives = new Func<double, double>[count];
+                for (int i = 0; i < count; i++)
+                {
+                    int k = i;
+                    powers[i] = x => Math.Pow(x, k);
+                    derivatives[i] = x => k == 0 ? 0.0 : k * Math.Pow(x, k - 1);
+                }
+                return new GeneralFunctionBasis(powers, derivatives);
+            }
+        }
+
         /// <summary>Returns the slope of the polynomial at x.</summary>
         public override double SlopeAt(double x)
         {
