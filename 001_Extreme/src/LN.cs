@@ -26,7 +26,7 @@ namespace Extreme
             var matrix = BaseMatrix as SparseCompressedColumnMatrix<A>;
             // The norm is kept before numeric factoring, presumably for later singularity checks.
             O = matrix.OneNorm();
-            Permutation = matrix.doi();
+            Permutation = matrix.GetSymmetricOrdering();
             AnalyzeStructure();
             // The symbolic structure has to exist before the numeric step fills it.
             bool res = dnu();
@@ -38,21 +38,21 @@ namespace Extreme
         {
             var sparseCompressedColumnMatrix = BaseMatrix as SparseCompressedColumnMatrix<A>;
             int rc = BaseMatrix.ColumnCount;
-            CR pattern = sparseCompressedColumnMatrix.SparsityPattern;
+            CompressedColumnPattern pattern = sparseCompressedColumnMatrix.SparsityPattern;
             // The pattern is brought to a single stored triangle before permuting whenever the
             // matrix does not store the upper triangle.
             if (sparseCompressedColumnMatrix.MatrixTriangle != MatrixTriangle.Upper)
                 pattern = pattern.dpj(rc, rc);
             // Applies the inverse fill-reducing permutation so that elimination runs in permuted
             // order.
-            CR permuted = pattern.dpk(rc, Permutation.GetInverse());
+            CompressedColumnPattern permuted = pattern.dpk(rc, Permutation.GetInverse());
             aar = new PQ(rc, permuted);
             int[] array = YF(rc, rc, 
                 permuted.dpj(rc, rc), aar);
             // The factor's sparsity pattern is fixed here with the column counts from the
             // elimination analysis, and the numeric step only fills in the values.
             LowerTriangularFactor = aaq = new SparseCompressedColumnMatrix<A>(rc, rc,
-                CR.O(array), MatrixStructure.LowerTriangular, 
+                CompressedColumnPattern.O(array), MatrixStructure.LowerTriangular, 
                 MatrixTriangle.Lower, MatrixDiagonal.NonUnitDiagonal);
         }
     }

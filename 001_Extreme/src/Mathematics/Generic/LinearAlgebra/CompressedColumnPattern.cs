@@ -1,3 +1,4 @@
+using System;
 namespace Extreme.Mathematics.Generic.LinearAlgebra
 {
     /// <summary>
@@ -34,6 +35,69 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         public int[] RowIndexes
         {
             get { return rowIndexes; }
+        }
+
+        /// <summary>
+        /// The pattern with room for <paramref name="columnCounts"/>[c] elements in column c, in
+        /// one array; the row indexes are still to be filled.
+        /// </summary>
+        public static CompressedColumnPattern O(int[] columnCounts)
+        {
+            int n = columnCounts.Length;
+            var pointerB = new int[n + 1];
+            var pointerE = new int[n];
+            for (int c = 0; c < n; c++)
+            {
+                pointerE[c] = pointerB[c] + columnCounts[c];
+                pointerB[c + 1] = pointerE[c];
+            }
+            return new CompressedColumnPattern(pointerB, pointerE, new int[pointerB[n]]);
+        }
+
+        /// <summary>
+        /// The pattern of the transpose of the <paramref name="rowCount"/> by
+        /// <paramref name="columnCount"/> matrix with this pattern.
+        /// </summary>
+        public CompressedColumnPattern dpj(int rowCount, int columnCount)
+        {
+            var counts = new int[rowCount];
+            for (int c = 0; c < columnCount; c++)
+                for (int p = pointerB[c]; p < pointerE[c]; p++)
+                    counts[rowIndexes[p]]++;
+            var result = O(counts);
+            var next = (int[])result.PointerB.Clone();
+            for (int c = 0; c < columnCount; c++)
+                for (int p = pointerB[c]; p < pointerE[c]; p++)
+                    result.RowIndexes[next[rowIndexes[p]]++] = c;
+            return result;
+        }
+
+        /// <summary>
+        /// The upper triangle of P A Pᵀ for the symmetric matrix of order <paramref name="n"/> whose
+        /// upper triangle has this pattern; <paramref name="inverse"/> gives the new position of
+        /// each row and column. Elements below the diagonal are skipped.
+        /// </summary>
+        public CompressedColumnPattern dpk(int n, Permutation inverse)
+        {
+            var counts = new int[n];
+            for (int c = 0; c < n; c++)
+                for (int p = pointerB[c]; p < pointerE[c]; p++)
+                {
+                    int r = rowIndexes[p];
+                    if (r > c) continue;
+                    counts[Math.Max(inverse[r], inverse[c])]++;
+                }
+            var result = O(counts);
+            var next = (int[])result.PointerB.Clone();
+            for (int c = 0; c < n; c++)
+                for (int p = pointerB[c]; p < pointerE[c]; p++)
+                {
+                    int r = rowIndexes[p];
+                    if (r > c) continue;
+                    int r2 = inverse[r], c2 = inverse[c];
+                    result.RowIndexes[next[Math.Max(r2, c2)]++] = Math.Min(r2, c2);
+                }
+            return result;
         }
 
         /// <summary>

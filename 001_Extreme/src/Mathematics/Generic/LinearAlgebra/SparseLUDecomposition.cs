@@ -215,7 +215,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             var indices = new int[values.Length];
             var length = this.SolveSparse(rightHandSide, values, indices);
             // Sorts the first length indices so the sparse result is filled in index order.
-            DV.AB(indices, 0, length);
+            Array.Sort(indices, 0, length);
 
             result.YF(length);
             // Clears the destination before the nonzero entries are copied in.
@@ -250,14 +250,14 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
             var rhsStorage = rightHandSide.FE();
 
-            var rhsValues = rhsStorage.get_O();
-            var rhsCount = rhsStorage.get_O();
-            var rhsFirst = rhsStorage.get_V();
+            var rhsValues = rhsStorage.Values;
+            var rhsCount = rhsStorage.Size;
+            var rhsFirst = rhsStorage.Beg;
             for (int i = 0; i < rhsCount; i++)
             {
                 // Each nonzero is moved to its row position after pivoting, so the triangular
                 // solves work in factored order.
-                indices[i] = this.RowPermutation.Inverse(rhsStorage.get_O()[rhsFirst + i]);
+                indices[i] = this.RowPermutation[rhsStorage.Indexes[rhsFirst + i]];
                 values[indices[i]] = rhsValues[rhsFirst + i];
             }
 
@@ -265,8 +265,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             var upper = (SparseCompressedColumnMatrix<A>)this.UpperTriangularFactor;
             // The lower solve extends the index list with fill-in and returns its new count, which
             // the upper solve then takes as input.
-            int n = lower.YF(rhsCount, indices, values);
-            n = upper.YF(n, indices, values);
+            int n = lower.SymbolicCholesky(rhsCount, indices, values);
+            n = upper.SymbolicCholesky(n, indices, values);
 
             return n;
         }

@@ -1,0 +1,21 @@
+using Extreme.Mathematics;
+using Extreme.Mathematics.Generic;
+
+namespace Extreme
+{
+    internal sealed partial class IN<A>
+    {
+        private partial class HN
+        {
+            /// <summary>
+            /// The orthogonal factor Q (m by m, m the row count of the base matrix) of
+            /// <paramref name="decomposition"/>, kept as its reflectors.
+            /// </summary>
+            public HN(IN<A> decomposition)
+                : base(decomposition.BaseMatrix.RowCount, decomposition.BaseMatrix.RowCount, ArrayAttributes.Default)
+            {
+                O = decomposition;
+            }
+        }
+    }
+}
