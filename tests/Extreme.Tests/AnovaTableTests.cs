@@ -19,3 +19,17 @@ public class AnovaTableTests
         Assert.Equal(1.0 / 3125, table.CompleteModelRow.PValue, 12);
     }
 }
+
+public class ModelFormulaTests
+{
+    [Fact]
+    public void FormulaSplitsIntoDependentAndIndependentNames()
+    {
+        string dependent;
+        string[] independent;
+        UnivariateModel.ParseFormula(" y ~ x1 + x2 ", out dependent, out independent);
+        Assert.Equal("y", dependent);
+        Assert.Equal(new[] { "x1", "x2" }, independent);
+        Assert.Throws<System.FormatException>(() => UnivariateModel.ParseFormula("y = x", out dependent, out independent));
+    }
+}
