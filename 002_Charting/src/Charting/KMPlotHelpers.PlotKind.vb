@@ -1,29 +1,45 @@
 Namespace Charting
 Partial Module KMPlotHelpers
+
     ''' <summary>
-    ''' What a survival or series plot draws: one group or two, centred or bounded, and which
-    ''' legend (numbers or percents, with lines, bands, fits, references or intervals).
+    ''' The layouts of the life-data line plot: one group (plain, filled, centred, bounded,
+    ''' reference lines, quarter lines), two groups, the percent (probability paper) plots, and the
+    ''' legend variants that name what the lines show (numbers or percents; fitted lines, bands,
+    ''' confidence limits, reference lines, censoring).
     ''' </summary>
     Public Enum PlotKind
         SingleGroupPlain
+        SingleGroupFilled
         SingleGroupCentered
         SingleGroupBounded
         SingleGroupCentredBounded
+        SingleGroupReference
+        SingleGroupReferenceZero
+        SingleGroupQuarterLine
         DualGroupPlain
+        DualGroupFilled
+        PercentLines
+        PercentRefLine
+        PercentSymbols
         LegendNumberLine
-        LegendNumberCensor
+        LegendNumberRef
         LegendNumberFit
+        LegendNumberFitRef
         LegendNumberFitBand
         LegendNumberFitCI
-        LegendNumberFitRef
+        LegendNumberCensor
         LegendPercentLine
-        LegendPercentBand
         LegendPercentRef
+        LegendPercentBand
+        LegendPercentDataSym
         LegendPercentFitBand
         LegendPercentFitCI
-        LegendCensorPercent
+        LegendFitPercent
         LegendFitCI
         LegendRefCI
+        LegendCensorPercent
+        LegendTwoLine
     End Enum
+
 End Module
 End Namespace

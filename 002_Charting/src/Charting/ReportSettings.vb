@@ -100,6 +100,13 @@ Module ReportSettings
         Public outputTemplate As String
         Public StartupPath As String
         Public templateDir As String
+        ' AppendMode 1 appends each run to the output; ClearState 1 clears it once, then 2.
+        Public AppendMode As Integer
+        Public ClearState As Integer
+        ' The title count and heading of the selection's own report at a Level above 0.
+        Public Level As Integer
+        Public TitleCount As Integer
+        Public Heading As String
     End Class
 
     ''' <summary>The colors of the program's forms, lines and tables.</summary>
@@ -166,10 +173,10 @@ Module ReportSettings
         Public WidthCode As Integer
     End Class
 
-    ''' <summary>A table of symbol values: N entries in D.</summary>
+    ''' <summary>The text symbol tables of the symbol drop-downs: D(0) to D(N).</summary>
     Public Class SymbolTableType
         Public N As Integer
-        Public D() As Double
+        Public D() As ChartStructures.TextSymbolDetailStructure
     End Class
 
     ''' <summary>An operator of the formula language.</summary>
