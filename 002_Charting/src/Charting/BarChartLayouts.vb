@@ -157,7 +157,7 @@ Module PlotLayouts
                 items(41) = state.BuildCheckBox(StringTable2.GetText(588731), 1, 1615, 0, "", 0, 0)
                 ' Everything built above is already in items when the array is handed over here;
                 ' only slot 88 is written after this call.
-                items(71) = state.FormatPlotLine(BRAVATRO.Enums._PlotSubType.L_Abbe, 72, items, 0, 0, 0, 0)
+                items(71) = state.BuildScatterPlot(BRAVATRO.Enums._PlotSubType.L_Abbe, 72, items, 0, 0, 0, 0)
                 items(88) = state.BuildList(BRAVATRO.Enums._ButtonType.List_1, StringTable2.GetText(564948), 1, 27, 635, 80, 0, 80, "", 0, 0, 0)
             Case 122
             Case 123

@@ -617,6 +617,40 @@ Partial Module ButtonFactory
 
 #End Region
 
+#Region "The plot buttons"
+
+		' The plot buttons of a panel: each builds the button line of its plot kind through
+		' FormatButtonLine, with the plot's sub type as the first stored value (the panel reads it
+		' back as the record's PlotSubType when the button opens its plot dialog), an optional top
+		' (0 keeps the layout position) and the stored values that follow; flagIndex is the slot
+		' that receives the plot's menu text.
+		Public Function BuildScatterPlot(ByVal subType As Enums._PlotSubType, ByVal flagIndex As Integer, ByRef items() As String, Optional ByVal top As Integer = 0, Optional ByVal third As Integer = 0, Optional ByVal fourth As Integer = 1, Optional ByVal fifth As Integer = 1) As String
+			Return FormatButtonLine(Enums._ButtonType.ButtonScatterPlot_46, flagIndex, items, subType, top, third, fourth, fifth)
+		End Function
+
+		Public Function BuildHistogram(ByVal subType As Enums._HistoPlotSubType, ByVal flagIndex As Integer, ByRef items() As String, Optional ByVal top As Integer = 0) As String
+			Return FormatButtonLine(Enums._ButtonType.ButtonHistogram_47, flagIndex, items, subType, top)
+		End Function
+
+		Public Function BuildProbabilityPlot(ByVal subType As Enums._ProbPlotSubType, ByVal flagIndex As Integer, ByRef items() As String, Optional ByVal top As Integer = 0, Optional ByVal third As Integer = 0) As String
+			Return FormatButtonLine(Enums._ButtonType.ButtonProbPlot_60, flagIndex, items, subType, top, third)
+		End Function
+
+		Public Function BuildForestPlotButtons(ByVal subType As Enums._ForestSubType, ByVal flagIndex As Integer, ByRef items() As String, Optional ByVal top As Integer = 0) As String
+			Return FormatButtonLine(Enums._ButtonType.ButtonForestPlot_84, flagIndex, items, subType, top)
+		End Function
+
+		Public Function BuildContourPlot(ByVal subType As Enums._ContourSubType, ByVal flagIndex As Integer, ByRef items() As String, Optional ByVal top As Integer = 0) As String
+			Return FormatButtonLine(Enums._ButtonType.ButtonContourPlot_78, flagIndex, items, subType, top)
+		End Function
+
+		' The survival plot button is the line-plot button (it opens KaplanMeierFrm).
+		Public Function BuildKMPlot(ByVal kind As KMPlotHelpers.PlotKind, ByVal flagIndex As Integer, ByRef items() As String, Optional ByVal top As Integer = 0) As String
+			Return FormatButtonLine(Enums._ButtonType.ButtonLinePlot_79, flagIndex, items, kind, top)
+		End Function
+
+#End Region
+
 	End Structure
 
 #End Region

@@ -51,7 +51,7 @@ Module ControlLayouts
 
                 ' FormatKMPlotLine stores into slot 5 and receives the whole array together with
                 ' 6, one above its own slot. No other line in this Case assigns 6.
-                Buttons_Txt(5) = Buttons.FormatKMPlotLine(KMPlotHelpers.PlotKind.SingleGroupPlain, 6, Buttons_Txt, 0)
+                Buttons_Txt(5) = Buttons.BuildKMPlot(KMPlotHelpers.PlotKind.SingleGroupPlain, 6, Buttons_Txt, 0)
 
             ' Number_Buttons is 156 and slot 156 itself is written by the second check box in the
             ' row before the third heading. The ReDim gives 157 entries (0 to 156), so this count
@@ -220,7 +220,7 @@ Module ControlLayouts
                 Buttons_Txt(76) = Buttons.BuildCheckBox(StringTable2.GetText(39110), 1, 108, 0, "", 0, 0)
                 ' Slot 24 receives the histogram line, and 25 is handed over with the array. No
                 ' other line here assigns 25.
-                Buttons_Txt(24) = Buttons.FormatHistogramLine(_HistoPlotSubType.Regular, 25, Buttons_Txt, 0)
+                Buttons_Txt(24) = Buttons.BuildHistogram(_HistoPlotSubType.Regular, 25, Buttons_Txt, 0)
 
                 Call Buttons.EndGroup()
                 ' The MoveToY arguments in this block (230, 440, then 35) are literal numbers, not
@@ -230,7 +230,7 @@ Module ControlLayouts
                 Buttons_Txt(77) = Buttons.BuildCheckBox(StringTable2.GetText(426899), 1, 108, 0, "", 0, 0)
                 ' Slot 28 receives the probability plot line, with 29 handed over. The next check
                 ' box starts at slot 78, so 29 to 34 stay clear of direct assignments.
-                Buttons_Txt(28) = Buttons.FormatProbPlotLine(_ProbPlotSubType.ManyGroups, 29, Buttons_Txt, 0, 0)
+                Buttons_Txt(28) = Buttons.BuildProbabilityPlot(_ProbPlotSubType.ManyGroups, 29, Buttons_Txt, 0, 0)
 
                 Call Buttons.EndGroup()
                 Call Buttons.SetTop(440)
@@ -247,7 +247,7 @@ Module ControlLayouts
                 Buttons_Txt(136) = Buttons.BuildSubHeading(StringTable2.GetText(548682), 0, 0, 0, 0)
 
                 Buttons_Txt(43) = Buttons.BuildCheckBox(StringTable2.GetText(550000), 1, 108, 0, "", 0, 0)
-                Buttons_Txt(44) = Buttons.FormatHistogramLine(_HistoPlotSubType.Regular, 45, Buttons_Txt, 0)
+                Buttons_Txt(44) = Buttons.BuildHistogram(_HistoPlotSubType.Regular, 45, Buttons_Txt, 0)
 
             ' Cases 13, 17 and 20 all use help entry 550081. Here Number_Buttons is 111 and slot
             ' 111 is written by the second column title below, so the ReDim has no spare slot at
@@ -364,18 +364,18 @@ Module ControlLayouts
                 Buttons_Txt(87) = Buttons.BuildCheckBox(StringTable2.GetText(550611), 1, 226, 0, "", 0, 0)
                 ' Slot 71 receives the scatter plot line, with 72 handed over. 72 is never
                 ' assigned directly, and the next pair starts at 73.
-                Buttons_Txt(71) = Buttons.FormatScatterPlotLine(_PlotSubType.ResidvsX, 72, Buttons_Txt, 0, 0, 1, 1)
+                Buttons_Txt(71) = Buttons.BuildScatterPlot(_PlotSubType.ResidvsX, 72, Buttons_Txt, 0, 0, 1, 1)
                 Buttons_Txt(89) = Buttons.BuildCheckBox(StringTable2.GetText(550666), 1, 226, 0, "", 0, 0)
                 ' Slot 73 receives the probability line, with 74 handed over. The second half
                 ' repeats the pattern at 101/102 and 105/106.
-                Buttons_Txt(73) = Buttons.FormatProbPlotLine(_ProbPlotSubType.FromProcedure, 74, Buttons_Txt, 0, 0)
+                Buttons_Txt(73) = Buttons.BuildProbabilityPlot(_ProbPlotSubType.FromProcedure, 74, Buttons_Txt, 0, 0)
                 Call Buttons.EndGroup()
                 Call Buttons.SetTop(328)
 
                 Buttons_Txt(88) = Buttons.BuildCheckBox(StringTable2.GetText(550727), 1, 226, 0, "", 0, 0)
-                Buttons_Txt(101) = Buttons.FormatScatterPlotLine(_PlotSubType.ResidvsX, 102, Buttons_Txt, 0, 0, 1, 1)
+                Buttons_Txt(101) = Buttons.BuildScatterPlot(_PlotSubType.ResidvsX, 102, Buttons_Txt, 0, 0, 1, 1)
                 Buttons_Txt(90) = Buttons.BuildCheckBox(StringTable2.GetText(550792), 1, 226, 0, "", 0, 0)
-                Buttons_Txt(105) = Buttons.FormatProbPlotLine(_ProbPlotSubType.FromProcedure, 106, Buttons_Txt, 0, 0)
+                Buttons_Txt(105) = Buttons.BuildProbabilityPlot(_ProbPlotSubType.FromProcedure, 106, Buttons_Txt, 0, 0)
 
                 Call Buttons.Push(205, 200)
                 Buttons_Txt(97) = Buttons.BuildHeading(StringTable2.GetText(550863), 0, 0, 0)
@@ -845,17 +845,17 @@ Module ControlLayouts
                 ' its own.
                 Call Buttons.BeginGroup()
                 Buttons_Txt(99) = Buttons.BuildCheckBox(StringTable2.GetText(426899), 1, 226, 0, "", 0, 0)
-                Buttons_Txt(151) = Buttons.FormatProbPlotLine(_ProbPlotSubType.FromProcedure, 152, Buttons_Txt, 0, 0)
+                Buttons_Txt(151) = Buttons.BuildProbabilityPlot(_ProbPlotSubType.FromProcedure, 152, Buttons_Txt, 0, 0)
                 Buttons_Txt(98) = Buttons.BuildCheckBox(StringTable2.GetText(552353), 1, 226, 0, "", 0, 0)
-                Buttons_Txt(155) = Buttons.FormatScatterPlotLine(_PlotSubType.ResidvsRow, 156, Buttons_Txt, 0, 0, 1, 1)
+                Buttons_Txt(155) = Buttons.BuildScatterPlot(_PlotSubType.ResidvsRow, 156, Buttons_Txt, 0, 0, 1, 1)
 
                 Call Buttons.EndGroup()
                 Call Buttons.SetTop(328)
 
                 Buttons_Txt(97) = Buttons.BuildCheckBox(StringTable2.GetText(552386), 1, 226, 0, "", 0, 0)
-                Buttons_Txt(159) = Buttons.FormatScatterPlotLine(_PlotSubType.ResidvsX, 160, Buttons_Txt, 0, 0, 1, 1)
+                Buttons_Txt(159) = Buttons.BuildScatterPlot(_PlotSubType.ResidvsX, 160, Buttons_Txt, 0, 0, 1, 1)
                 Buttons_Txt(96) = Buttons.BuildCheckBox(StringTable2.GetText(552421), 1, 226, 0, "", 0, 0)
-                Buttons_Txt(163) = Buttons.FormatScatterPlotLine(_PlotSubType.ResidvsX, 164, Buttons_Txt, 0, 0, 1, 1)
+                Buttons_Txt(163) = Buttons.BuildScatterPlot(_PlotSubType.ResidvsX, 164, Buttons_Txt, 0, 0, 1, 1)
 
                 Call Buttons.Push(205, 200)
                 Buttons_Txt(147) = Buttons.BuildHeading(StringTable2.GetText(550863), 0, 0, 0)
@@ -1040,21 +1040,21 @@ Module ControlLayouts
                 Buttons_Txt(59) = Buttons.BuildCheckBox(StringTable2.GetText(553093), 1, 226, 0, "", 0, 0)
                 ' Each plot line goes in slot n and is handed n+1: 34/35, 38/39 and 64/65 here,
                 ' then 68/69, 72/73 and 76/77 after MoveToY.
-                Buttons_Txt(34) = Buttons.FormatPlotLine(_PlotSubType.OneGroup, 35, Buttons_Txt, 0, 0, 0)
+                Buttons_Txt(34) = Buttons.BuildScatterPlot(_PlotSubType.OneGroup, 35, Buttons_Txt, 0, 0, 0)
                 Buttons_Txt(87) = Buttons.BuildCheckBox(StringTable2.GetText(550611), 1, 226, 0, "", 0, 0)
-                Buttons_Txt(38) = Buttons.FormatScatterPlotLine(_PlotSubType.ResidvsX, 39, Buttons_Txt, 0, 0, 1, 1)
+                Buttons_Txt(38) = Buttons.BuildScatterPlot(_PlotSubType.ResidvsX, 39, Buttons_Txt, 0, 0, 1, 1)
                 Buttons_Txt(89) = Buttons.BuildCheckBox(StringTable2.GetText(550666), 1, 226, 0, "", 0, 0)
-                Buttons_Txt(64) = Buttons.FormatProbPlotLine(_ProbPlotSubType.FromProcedure, 65, Buttons_Txt, 0, 0)
+                Buttons_Txt(64) = Buttons.BuildProbabilityPlot(_ProbPlotSubType.FromProcedure, 65, Buttons_Txt, 0, 0)
 
                 Call Buttons.EndGroup()
                 Call Buttons.SetTop(328)
 
                 Buttons_Txt(60) = Buttons.BuildCheckBox(StringTable2.GetText(553148), 1, 226, 0, "", 0, 0)
-                Buttons_Txt(68) = Buttons.FormatPlotLine(_PlotSubType.OneGroup, 69, Buttons_Txt, 0, 0, 0)
+                Buttons_Txt(68) = Buttons.BuildScatterPlot(_PlotSubType.OneGroup, 69, Buttons_Txt, 0, 0, 0)
                 Buttons_Txt(88) = Buttons.BuildCheckBox(StringTable2.GetText(550727), 1, 226, 0, "", 0, 0)
-                Buttons_Txt(72) = Buttons.FormatScatterPlotLine(_PlotSubType.ResidvsX, 73, Buttons_Txt, 0, 0, 1, 1)
+                Buttons_Txt(72) = Buttons.BuildScatterPlot(_PlotSubType.ResidvsX, 73, Buttons_Txt, 0, 0, 1, 1)
                 Buttons_Txt(90) = Buttons.BuildCheckBox(StringTable2.GetText(550792), 1, 226, 0, "", 0, 0)
-                Buttons_Txt(76) = Buttons.FormatProbPlotLine(_ProbPlotSubType.FromProcedure, 77, Buttons_Txt, 0, 0)
+                Buttons_Txt(76) = Buttons.BuildProbabilityPlot(_ProbPlotSubType.FromProcedure, 77, Buttons_Txt, 0, 0)
 
                 Call Buttons.Push(205, 200)
                 Buttons_Txt(55) = Buttons.BuildHeading(StringTable2.GetText(546415), 0, 0, 0)
@@ -1144,13 +1144,13 @@ Module ControlLayouts
 
                 Call Buttons.BeginGroup()
                 Buttons_Txt(24) = Buttons.BuildCheckBox(StringTable2.GetText(553093), 1, 226, 0, "", 0, 0)
-                Buttons_Txt(26) = Buttons.FormatPlotLine(_PlotSubType.OneGroup, 27, Buttons_Txt, 0, 0, 0)
+                Buttons_Txt(26) = Buttons.BuildScatterPlot(_PlotSubType.OneGroup, 27, Buttons_Txt, 0, 0, 0)
 
                 Call Buttons.EndGroup()
                 Call Buttons.SetTop(328)
 
                 Buttons_Txt(25) = Buttons.BuildCheckBox(StringTable2.GetText(553148), 1, 226, 0, "", 0, 0)
-                Buttons_Txt(18) = Buttons.FormatPlotLine(_PlotSubType.OneGroup, 21, Buttons_Txt, 0, 0, 0)
+                Buttons_Txt(18) = Buttons.BuildScatterPlot(_PlotSubType.OneGroup, 21, Buttons_Txt, 0, 0, 0)
 
             ' Same layout as case 18 with its own ids: 2615 and 2616 for the variable boxes, 560
             ' and 561 for the grids. More check boxes pass 1 in the second argument.
@@ -1232,7 +1232,7 @@ Module ControlLayouts
                 Buttons_Txt(26) = Buttons.BuildHeading(StringTable2.GetText(553982), 0, 0, 0)
                 Buttons_Txt(17) = Buttons.BuildListBox(_ButtonType.List_1, StringTable2.GetText(554007), 2, 1353, 562, 0, 0, 0, "", 0, 0, 0)
                 Buttons_Txt(18) = Buttons.BuildSubHeading(StringTable2.GetText(554056), 0, 0, 0, 0)
-                Buttons_Txt(19) = Buttons.FormatScatterPlotLine(_PlotSubType.OneGroup, 0, Buttons_Txt, 0, 0, 1, 1)
+                Buttons_Txt(19) = Buttons.BuildScatterPlot(_PlotSubType.OneGroup, 0, Buttons_Txt, 0, 0, 1, 1)
 
             ' Uses help entry 550081, like cases 13 and 17. Number_Buttons is 166, and slot 166 is
             ' written by the second column title, so the count has no spare slot at the top.
@@ -1373,21 +1373,21 @@ Module ControlLayouts
                 ' 76/77.
                 Call Buttons.BeginGroup()
                 Buttons_Txt(59) = Buttons.BuildCheckBox(StringTable2.GetText(553093), 1, 226, 0, "", 0, 0)
-                Buttons_Txt(124) = Buttons.FormatPlotLine(_PlotSubType.OneGroup, 125, Buttons_Txt, 0, 0, 0)
+                Buttons_Txt(124) = Buttons.BuildScatterPlot(_PlotSubType.OneGroup, 125, Buttons_Txt, 0, 0, 0)
                 Buttons_Txt(87) = Buttons.BuildCheckBox(StringTable2.GetText(550611), 1, 226, 0, "", 0, 0)
-                Buttons_Txt(128) = Buttons.FormatScatterPlotLine(_PlotSubType.ResidvsX, 129, Buttons_Txt, 0, 0, 1, 1)
+                Buttons_Txt(128) = Buttons.BuildScatterPlot(_PlotSubType.ResidvsX, 129, Buttons_Txt, 0, 0, 1, 1)
                 Buttons_Txt(89) = Buttons.BuildCheckBox(StringTable2.GetText(550666), 1, 226, 0, "", 0, 0)
-                Buttons_Txt(94) = Buttons.FormatProbPlotLine(_ProbPlotSubType.FromProcedure, 95, Buttons_Txt, 0, 0)
+                Buttons_Txt(94) = Buttons.BuildProbabilityPlot(_ProbPlotSubType.FromProcedure, 95, Buttons_Txt, 0, 0)
 
                 Call Buttons.EndGroup()
                 Call Buttons.SetTop(328)
 
                 Buttons_Txt(60) = Buttons.BuildCheckBox(StringTable2.GetText(553148), 1, 226, 0, "", 0, 0)
-                Buttons_Txt(68) = Buttons.FormatPlotLine(_PlotSubType.OneGroup, 69, Buttons_Txt, 0, 0, 0)
+                Buttons_Txt(68) = Buttons.BuildScatterPlot(_PlotSubType.OneGroup, 69, Buttons_Txt, 0, 0, 0)
                 Buttons_Txt(88) = Buttons.BuildCheckBox(StringTable2.GetText(550727), 1, 226, 0, "", 0, 0)
-                Buttons_Txt(72) = Buttons.FormatScatterPlotLine(_PlotSubType.ResidvsX, 73, Buttons_Txt, 0, 0, 1, 1)
+                Buttons_Txt(72) = Buttons.BuildScatterPlot(_PlotSubType.ResidvsX, 73, Buttons_Txt, 0, 0, 1, 1)
                 Buttons_Txt(90) = Buttons.BuildCheckBox(StringTable2.GetText(550792), 1, 226, 0, "", 0, 0)
-                Buttons_Txt(76) = Buttons.FormatProbPlotLine(_ProbPlotSubType.FromProcedure, 77, Buttons_Txt, 0, 0)
+                Buttons_Txt(76) = Buttons.BuildProbabilityPlot(_ProbPlotSubType.FromProcedure, 77, Buttons_Txt, 0, 0)
 
                 Call Buttons.Push(205, 200)
                 Buttons_Txt(159) = Buttons.BuildHeading(StringTable2.GetText(546415), 0, 0, 0)

@@ -471,7 +471,7 @@ Case 203
 
    ' Receives items and 95 like the button lines above. It sees the array as filled up to here, so
    ' it must stay the last entry.
-   items(94) = layout.FormatPlotLine(BRAVATRO.Enums._PlotSubType.ManyGroupsConnected, 95, items, 0, 0, 1, 1)
+   items(94) = layout.BuildScatterPlot(BRAVATRO.Enums._PlotSubType.ManyGroupsConnected, 95, items, 0, 0, 1, 1)
 
 
  End Select

@@ -459,7 +459,7 @@ Namespace Charting
                 VarHelps(232) = z.BuildCheckBox(StringTable2.GetText(39110), 1, 39, histx, "", 0, 0)
 
                 'Histogram
-                VarHelps(84) = z.BuildHistogramOptions(_HistoPlotSubType.Regular, 85, VarHelps, histx)
+                VarHelps(84) = z.BuildHistogram(_HistoPlotSubType.Regular, 85, VarHelps, histx)
 
 
                 z.initializeSideBox()
@@ -472,7 +472,7 @@ Namespace Charting
                 ' Each plot-option builder gets the VarHelps array and the slot right after the
                 ' one it returns into (84 and 85, 88 and 89, 273 and 274, and so on). No other
                 ' line here assigns those second slots, so keep them free when adding fields.
-                VarHelps(88) = z.BuildProbPlotOptions(_ProbPlotSubType.ManyGroups, 89, VarHelps, probx, 0)
+                VarHelps(88) = z.BuildProbabilityPlot(_ProbPlotSubType.ManyGroups, 89, VarHelps, probx, 0)
 
                 z.finalizeCorner()
 
@@ -483,7 +483,7 @@ Namespace Charting
                 VarHelps(157) = z.BuildCheckBox(StringTable2.GetText(588731), 0, 41, coneyz, "", 0, 0)
 
                 'VarHelps 273
-                VarHelps(273) = z.BuildPlotOptions(_PlotSubType.OneGroup, 274, VarHelps, coneyz, 0, 1, 1)
+                VarHelps(273) = z.BuildScatterPlot(_PlotSubType.OneGroup, 274, VarHelps, coneyz, 0, 1, 1)
 
                 z.initializeSideBox()
 
@@ -512,27 +512,27 @@ Namespace Charting
                 VarHelps(239) = z.BuildCheckBox(StringTable2.GetText(596694), 0, 42, histx, "", 0, 0)
 
                 'ResidvsX
-                VarHelps(284) = z.BuildPlotOptions(_PlotSubType.ResidvsX, 285, VarHelps, histx, 0, 1, 1)
+                VarHelps(284) = z.BuildScatterPlot(_PlotSubType.ResidvsX, 285, VarHelps, histx, 0, 1, 1)
 
 
                 z.initializeSideBox()
                 'VarHelps 235
                 VarHelps(235) = z.BuildCheckBox(StringTable2.GetText(596731), 0, 43, probx, "", 0, 0)
                 'ResidvsX
-                VarHelps(341) = z.BuildPlotOptions(_PlotSubType.ResidvsX, 342, VarHelps, probx, 0, 1, 1)
+                VarHelps(341) = z.BuildScatterPlot(_PlotSubType.ResidvsX, 342, VarHelps, probx, 0, 1, 1)
 
                 z.initializeSideBox()
                 'VarHelps 236
                 VarHelps(236) = z.BuildCheckBox(StringTable2.GetText(596758), 0, 44, coneyz, "", 0, 0)
                 'ResidvsX
-                VarHelps(295) = z.BuildPlotOptions(_PlotSubType.ResidvsX, 296, VarHelps, coneyz, 0, 1, 1)
+                VarHelps(295) = z.BuildScatterPlot(_PlotSubType.ResidvsX, 296, VarHelps, coneyz, 0, 1, 1)
 
                 z.initializeSideBox()
                 'VarHelps 233
                 VarHelps(233) = z.BuildCheckBox(StringTable2.GetText(596789), 0, 45, queryx, "", 0, 0)
 
                 'ResidvsX
-                VarHelps(303) = z.BuildPlotOptions(_PlotSubType.ResidvsX, 304, VarHelps, queryx, 0, 1, 1)
+                VarHelps(303) = z.BuildScatterPlot(_PlotSubType.ResidvsX, 304, VarHelps, queryx, 0, 1, 1)
 
                 VarHelps(32) = z.FormatVertSpacer(-6)
 
@@ -541,18 +541,18 @@ Namespace Charting
                 'VarHelps 234
                 VarHelps(234) = z.BuildCheckBox(StringTable2.GetText(596818), 1, 46, histx, "", 0, 0)
                 'ResidvsX
-                VarHelps(108) = z.BuildPlotOptions(_PlotSubType.ResidvsX, 109, VarHelps, histx, 0, 1, 1)
+                VarHelps(108) = z.BuildScatterPlot(_PlotSubType.ResidvsX, 109, VarHelps, histx, 0, 1, 1)
 
                 z.initializeSideBox()
                 'VarHelps 237
                 VarHelps(237) = z.BuildCheckBox(StringTable2.GetText(596841), 0, 47, probx, "", 0, 0)
                 'ResidvsX
-                VarHelps(357) = z.BuildPlotOptions(_PlotSubType.ResidvsX, 358, VarHelps, probx, 0, 1, 1)
+                VarHelps(357) = z.BuildScatterPlot(_PlotSubType.ResidvsX, 358, VarHelps, probx, 0, 1, 1)
 
                 z.initializeSideBox()
                 'VarHelps 238
                 VarHelps(238) = z.BuildCheckBox(StringTable2.GetText(596868), 0, 48, coneyz, "", 0, 0)
-                VarHelps(24) = z.BuildPlotOptions(_PlotSubType.OneGroup, 25, VarHelps, coneyz, 0, 1, 1)
+                VarHelps(24) = z.BuildScatterPlot(_PlotSubType.OneGroup, 25, VarHelps, coneyz, 0, 1, 1)
 
                 VarHelps(35) = z.FormatVertSpacer(-6)
                 z.initializeCorner()
@@ -564,7 +564,7 @@ Namespace Charting
                 'VarHelps 3
                 VarHelps(3) = z.BuildCheckBox(StringTable2.GetText(596948), 1, 49, histx, "", 0, 0)
                 'Time-Series Plot
-                VarHelps(270) = z.BuildHistogramOptions(_HistoPlotSubType.Regular, 271, VarHelps, histx)
+                VarHelps(270) = z.BuildHistogram(_HistoPlotSubType.Regular, 271, VarHelps, histx)
 
                 z.Push(130, 220)
                 'VarHelps 262

@@ -447,18 +447,18 @@ Module DialogLayouts
                 ' The plot builders in this section are paired 125/124, 129/128 and 95/94, and in
                 ' the second column 69/68, 73/72 and 77/76. This case never assigns any of the
                 ' passed indices directly.
-                items(124) = layout.BuildPlot(Enums._PlotSubType.OneGroup, 125, items, 0, 0, 0)
+                items(124) = layout.BuildScatterPlot(Enums._PlotSubType.OneGroup, 125, items, 0, 0, 0)
                 items(87) = layout.BuildCheckBox(StringTable2.GetText(550611), 1, 226, 0, "", 0, 0)
-                items(128) = layout.BuildResidualPlot(Enums._PlotSubType.ResidvsX, 129, items, 0, 0, 1, 1)
+                items(128) = layout.BuildScatterPlot(Enums._PlotSubType.ResidvsX, 129, items, 0, 0, 1, 1)
                 items(89) = layout.BuildCheckBox(StringTable2.GetText(550666), 1, 226, 0, "", 0, 0)
                 items(94) = layout.BuildProbabilityPlot(Enums._ProbPlotSubType.FromProcedure, 95, items, 0, 0)
                 layout.NewColumn()
                 layout.SetLeft(328)
                 items(60) = layout.BuildCheckBox(StringTable2.GetText(553148), 1, 226, 0, "", 0, 0)
                 ' 129 - 60 is 69, one past items(68), which keeps the pairing rule.
-                items(68) = layout.BuildPlot(Enums._PlotSubType.OneGroup, 129 - 60, items, 0, 0, 0)
+                items(68) = layout.BuildScatterPlot(Enums._PlotSubType.OneGroup, 129 - 60, items, 0, 0, 0)
                 items(88) = layout.BuildCheckBox(StringTable2.GetText(550727), 1, 226, 0, "", 0, 0)
-                items(72) = layout.BuildResidualPlot(Enums._PlotSubType.ResidvsX, 73, items, 0, 0, 1, 1)
+                items(72) = layout.BuildScatterPlot(Enums._PlotSubType.ResidvsX, 73, items, 0, 0, 1, 1)
                 items(90) = layout.BuildCheckBox(StringTable2.GetText(550792), 1, 226, 0, "", 0, 0)
                 items(76) = layout.BuildProbabilityPlot(Enums._ProbPlotSubType.FromProcedure, 77, items, 0, 0)
                 layout.Push(205, 200)

@@ -120,18 +120,18 @@ Module DialogLayouts2
 				' Besides its own slot 45, the plot row receives the whole array and a second slot
 				' number, 46. Nothing else in this case writes 46, and it must stay within the
 				' bound. The same pairing is used for 49 with 50 and 53 with 54.
-				_ProcVars(Index) = P.BuildFitPlot(KMPlotHelpers.PlotKind.LegendNumberFit, 46, _ProcVars, 0)
+				_ProcVars(Index) = P.BuildKMPlot(KMPlotHelpers.PlotKind.LegendNumberFit, 46, _ProcVars, 0)
 				Index = 65
 				_ProcVars(Index) = P.BuildCheckBox(ResourceStrings.GetString(582416), 0, 226, 0, "", 0, 0)
 				Index = 49
-				_ProcVars(Index) = P.BuildFitPlot(KMPlotHelpers.PlotKind.LegendNumberFitCI, 50, _ProcVars, 0)
+				_ProcVars(Index) = P.BuildKMPlot(KMPlotHelpers.PlotKind.LegendNumberFitCI, 50, _ProcVars, 0)
 				P.EndRow()
 				P.NextColumn()
 				P.SetColumnWidth(328)
 				Index = 21
 				_ProcVars(Index) = P.BuildCheckBox(ResourceStrings.GetString(584233), 0, 226, 0, "", 0, 0)
 				Index = 53
-				_ProcVars(Index) = P.BuildFitPlot(KMPlotHelpers.PlotKind.LegendNumberFitRef, 54, _ProcVars, 0)
+				_ProcVars(Index) = P.BuildKMPlot(KMPlotHelpers.PlotKind.LegendNumberFitRef, 54, _ProcVars, 0)
 				P.EndColumns()
 				Index = 171
 				_ProcVars(Index) = P.BuildSubHeading(ResourceStrings.GetString(584266), 0, 0, 0, 0)
@@ -412,7 +412,7 @@ Module DialogLayouts2
 				Index = 122
 				' The histogram and probability rows follow the same pairing: 122 with 123, 126
 				' with 127, and 158 with 159 further down.
-				_ProcVars(Index) = P.BuildHistogramPlot(_HistoPlotSubType.Regular, 123, _ProcVars, 0)
+				_ProcVars(Index) = P.BuildHistogram(_HistoPlotSubType.Regular, 123, _ProcVars, 0)
 				Index = 48
 				_ProcVars(Index) = P.BuildCheckBox(ResourceStrings.GetString(426899), 1, 226, 0, "", 0, 0)
 				Index = 126
@@ -420,7 +420,7 @@ Module DialogLayouts2
 				Index = 157
 				_ProcVars(Index) = P.BuildLabelTitle(ResourceStrings.GetString(601456), 0, 0, 0, 0)
 				Index = 158
-				_ProcVars(Index) = P.BuildHistogramPlot(_HistoPlotSubType.Regular, 159, _ProcVars, 0)
+				_ProcVars(Index) = P.BuildHistogram(_HistoPlotSubType.Regular, 159, _ProcVars, 0)
 				P.EndColumns()
 				Index = 101
 				_ProcVars(Index) = P.BuildHeading(ResourceStrings.GetString(553982), 0, 0, 0)
@@ -882,7 +882,7 @@ Module DialogLayouts2
 				Index = 232
 				_ProcVars(Index) = P.BuildCheckBox(ResourceStrings.GetString(39110), 0, 226, 0, "", 0, 0)
 				Index = 84
-				_ProcVars(Index) = P.BuildHistogramPlot(_HistoPlotSubType.Regular, 85, _ProcVars, 0)
+				_ProcVars(Index) = P.BuildHistogram(_HistoPlotSubType.Regular, 85, _ProcVars, 0)
 				Index = 231
 				_ProcVars(Index) = P.BuildCheckBox(ResourceStrings.GetString(426899), 0, 226, 0, "", 0, 0)
 				Index = 88
@@ -929,7 +929,7 @@ Module DialogLayouts2
 				Index = 402
 				_ProcVars(Index) = P.BuildLabelTitle(ResourceStrings.GetString(604828), 0, 0, 0, 0)
 				Index = 403
-				_ProcVars(Index) = P.BuildHistogramPlot(_HistoPlotSubType.Regular, 404, _ProcVars, 0)
+				_ProcVars(Index) = P.BuildHistogram(_HistoPlotSubType.Regular, 404, _ProcVars, 0)
 				P.Push(180, 220)
 				Index = 332
 				_ProcVars(Index) = P.BuildHeading(ResourceStrings.GetString(597740), 0, 0, 0)

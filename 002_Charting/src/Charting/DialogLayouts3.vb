@@ -654,16 +654,16 @@ Module DialogLayouts3
                 ' case no line writes any of the slots passed as second argument to a plot-button
                 ' call (35, 39, 133, 52, 147, 139, 143). Keep them free of direct assignments when
                 ' adding items.
-                items(34) = layout.BuildCurveFitPlotButtons(_PlotSubType.CurveFitManyGroups, 35, items, 0, 0, 0)
+                items(34) = layout.BuildScatterPlot(_PlotSubType.CurveFitManyGroups, 35, items, 0, 0, 0)
 
                 items(27) = layout.BuildCheckBox(StringTable2.GetText(623988), 1, 226, 0, "", 0, 0)
 
-                items(38) = layout.BuildScatterPlotButtons(_PlotSubType.ResidvsX, 39, items, 0, 0, 1, 1)
+                items(38) = layout.BuildScatterPlot(_PlotSubType.ResidvsX, 39, items, 0, 0, 1, 1)
 
                 items(29) = layout.BuildCheckBox(StringTable2.GetText(624021), 0, 226, 0, "", 0, 0)
-                items(132) = layout.BuildProbPlotButtons(_ProbPlotSubType.WithDataLabels, 133, items, 0, 0)
+                items(132) = layout.BuildProbabilityPlot(_ProbPlotSubType.WithDataLabels, 133, items, 0, 0)
                 items(135) = layout.BuildLabelTitle(StringTable2.GetText(601456), 0, 0, 0, 0)
-                items(51) = layout.BuildHistogramButtons(_HistoPlotSubType.Regular, 52, items, 0)
+                items(51) = layout.BuildHistogram(_HistoPlotSubType.Regular, 52, items, 0)
                 ' The second column starts at 328. Cases 178, 179 and 180 use the same offset for
                 ' their plot columns.
                 layout.ReturnToTop()
@@ -671,14 +671,14 @@ Module DialogLayouts3
                 items(62) = layout.BuildCheckBox(StringTable2.GetText(624060), 0, 226, 0, "", 0, 0)
                 items(26) = layout.BuildCheckBox(StringTable2.GetText(624125), 0, 226, 0, "", 0, 0)
 
-                items(146) = layout.BuildCurveFitPlotButtons(_PlotSubType.CurveFitManyGroups, 147, items, 0, 0, 0)
+                items(146) = layout.BuildScatterPlot(_PlotSubType.CurveFitManyGroups, 147, items, 0, 0, 0)
 
                 items(28) = layout.BuildCheckBox(StringTable2.GetText(624194), 0, 226, 0, "", 0, 0)
 
-                items(137) = layout.BuildScatterPlotButtons(_PlotSubType.ResidvsX, 139, items, 0, 0, 1, 1)
+                items(137) = layout.BuildScatterPlot(_PlotSubType.ResidvsX, 139, items, 0, 0, 1, 1)
 
                 items(30) = layout.BuildCheckBox(StringTable2.GetText(624241), 0, 226, 0, "", 0, 0)
-                items(142) = layout.BuildProbPlotButtons(_ProbPlotSubType.WithDataLabels, 143, items, 0, 0)
+                items(142) = layout.BuildProbabilityPlot(_ProbPlotSubType.WithDataLabels, 143, items, 0, 0)
                 ' Push starts the next section. The controls below come after both plot columns in
                 ' call order.
                 layout.Push(215, 110)
@@ -770,9 +770,9 @@ Module DialogLayouts3
                 layout.ReturnToTop()
                 layout.SetLeft(328)
                 items(44) = layout.BuildCheckBox(StringTable2.GetText(625397), 1, 226, 0, "", 0, 0)
-                items(75) = layout.BuildScatterPlotButtons(_PlotSubType.Radial, 76, items, 0, 0, 1, 1)
+                items(75) = layout.BuildScatterPlot(_PlotSubType.Radial, 76, items, 0, 0, 1, 1)
                 items(83) = layout.BuildCheckBox(StringTable2.GetText(625420), 1, 226, 0, "", 0, 0)
-                items(64) = layout.BuildScatterPlotButtons(_PlotSubType.L_Abbe, 65, items, 0, 1, 1, 1)
+                items(64) = layout.BuildScatterPlot(_PlotSubType.L_Abbe, 65, items, 0, 1, 1, 1)
 
                 layout.Push(125, 200)
                 items(149) = layout.BuildHeading(StringTable2.GetText(544617), 0, 0, 0)
@@ -906,9 +906,9 @@ Module DialogLayouts3
                 layout.ReturnToTop()
                 layout.SetLeft(328)
                 items(44) = layout.BuildCheckBox(StringTable2.GetText(625397), 1, 226, 0, "", 0, 0)
-                items(75) = layout.BuildScatterPlotButtons(_PlotSubType.Radial, 76, items, 0, 0, 1, 1)
+                items(75) = layout.BuildScatterPlot(_PlotSubType.Radial, 76, items, 0, 0, 1, 1)
                 items(83) = layout.BuildCheckBox(StringTable2.GetText(625420), 1, 226, 0, "", 0, 0)
-                items(64) = layout.BuildScatterPlotButtons(_PlotSubType.L_Abbe, 65, items, 0, 1, 1, 1)
+                items(64) = layout.BuildScatterPlot(_PlotSubType.L_Abbe, 65, items, 0, 1, 1, 1)
 
                 layout.Push(125, 200)
                 items(158) = layout.BuildHeading(StringTable2.GetText(544617), 0, 0, 0)
@@ -1010,11 +1010,11 @@ Module DialogLayouts3
                 ' and 72. Cases 178 and 179 build three sets with the proportion subtypes.
                 items(71) = layout.BuildForestPlotButtons(_ForestSubType.Means, 72, items, 0)
                 items(44) = layout.BuildCheckBox(StringTable2.GetText(625397), 1, 226, 0, "", 0, 0)
-                items(75) = layout.BuildScatterPlotButtons(_PlotSubType.Radial, 76, items, 0, 0, 1, 1)
+                items(75) = layout.BuildScatterPlot(_PlotSubType.Radial, 76, items, 0, 0, 1, 1)
                 layout.ReturnToTop()
                 layout.SetLeft(328)
                 items(83) = layout.BuildCheckBox(StringTable2.GetText(625420), 1, 226, 0, "", 0, 0)
-                items(64) = layout.BuildScatterPlotButtons(_PlotSubType.L_Abbe, 65, items, 0, 1, 1, 1)
+                items(64) = layout.BuildScatterPlot(_PlotSubType.L_Abbe, 65, items, 0, 1, 1, 1)
 
                 layout.Push(125, 200)
                 ssCmd = StringTable2.GetText(627142)

@@ -310,17 +310,17 @@ Module FormLayout2
                 ' Each plot builder receives the whole array and the slot right after its own (85
                 ' here). In this method those following slots (85, 89, 274, 285, 342, 296, 304,
                 ' 109, 358, 25, 271) are never assigned any other control.
-                controls(CInt(84)) = layout.MakeHistogramPlot(_HistoPlotSubType.Regular, 85, controls, row1Top)
+                controls(CInt(84)) = layout.BuildHistogram(_HistoPlotSubType.Regular, 85, controls, row1Top)
                 layout.ResetToolMargin()
                 controls(CInt(231)) = layout.BuildCheckBox(StringTable2.GetText(426899), 1, 40, row2Top, "", 0, 0)
-                controls(CInt(88)) = layout.MakeProbabilityPlot(_ProbPlotSubType.ManyGroups, 89, controls, row2Top, 0)
+                controls(CInt(88)) = layout.BuildProbabilityPlot(_ProbPlotSubType.ManyGroups, 89, controls, row2Top, 0)
                 layout.EndToolBarGroup()
                 layout.ResetToolMargin()
 
                 ' This row uses the same checkbox-then-plot pairing as the rows above, with the
                 ' OneGroup subtype instead of a histogram or probability plot.
                 controls(CInt(157)) = layout.BuildCheckBox(StringTable2.GetText(588731), 0, 41, (row3Top), "", 0, 0)
-                controls(CInt(273)) = layout.MakePlot(_PlotSubType.OneGroup, 274, controls, row3Top, 0, 1, 1)
+                controls(CInt(273)) = layout.BuildScatterPlot(_PlotSubType.OneGroup, 274, controls, row3Top, 0, 1, 1)
 
                 layout.ResetToolMargin()
 
@@ -338,27 +338,27 @@ Module FormLayout2
                 ' Each residual row pairs a checkbox with a plot built at the same row top. The
                 ' checkbox ids run 42 through 48 across this block and the next.
                 controls(CInt(239)) = layout.BuildCheckBox(StringTable2.GetText(596694), 0, 42, row1Top, "", 0, 0)
-                controls(CInt(284)) = layout.MakePlot(_PlotSubType.ResidvsX, 285, controls, row1Top, 0, 1, 1)
+                controls(CInt(284)) = layout.BuildScatterPlot(_PlotSubType.ResidvsX, 285, controls, row1Top, 0, 1, 1)
                 layout.ResetToolMargin()
                 controls(CInt(235)) = layout.BuildCheckBox(StringTable2.GetText(596731), 0, 43, row2Top, "", 0, 0)
-                controls(CInt(341)) = layout.MakePlot(_PlotSubType.ResidvsX, 342, controls, row2Top, 0, 1, 1)
+                controls(CInt(341)) = layout.BuildScatterPlot(_PlotSubType.ResidvsX, 342, controls, row2Top, 0, 1, 1)
                 layout.ResetToolMargin()
                 controls(CInt(236)) = layout.BuildCheckBox(StringTable2.GetText(596758), 0, 44, (row3Top), "", 0, 0)
-                controls(CInt(295)) = layout.MakePlot(_PlotSubType.ResidvsX, 296, controls, row3Top, 0, 1, 1)
+                controls(CInt(295)) = layout.BuildScatterPlot(_PlotSubType.ResidvsX, 296, controls, row3Top, 0, 1, 1)
                 layout.ResetToolMargin()
                 controls(CInt(233)) = layout.BuildCheckBox(StringTable2.GetText(596789), 0, 45, row4Top, "", 0, 0)
-                controls(CInt(303)) = layout.MakePlot(_PlotSubType.ResidvsX, 304, controls, row4Top, 0, 1, 1)
+                controls(CInt(303)) = layout.BuildScatterPlot(_PlotSubType.ResidvsX, 304, controls, row4Top, 0, 1, 1)
                 controls(CInt(32)) = layout.FormatVertSpacer(-6)
 
                 layout.StartToolBarRow()
                 controls(CInt(234)) = layout.BuildCheckBox(StringTable2.GetText(596818), 1, 46, row1Top, "", 0, 0)
-                controls(CInt(108)) = layout.MakePlot(_PlotSubType.ResidvsX, 109, controls, row1Top, 0, 1, 1)
+                controls(CInt(108)) = layout.BuildScatterPlot(_PlotSubType.ResidvsX, 109, controls, row1Top, 0, 1, 1)
                 layout.ResetToolMargin()
                 controls(CInt(237)) = layout.BuildCheckBox(StringTable2.GetText(596841), 0, 47, row2Top, "", 0, 0)
-                controls(CInt(357)) = layout.MakePlot(_PlotSubType.ResidvsX, 358, controls, row2Top, 0, 1, 1)
+                controls(CInt(357)) = layout.BuildScatterPlot(_PlotSubType.ResidvsX, 358, controls, row2Top, 0, 1, 1)
                 layout.ResetToolMargin()
                 controls(CInt(238)) = layout.BuildCheckBox(StringTable2.GetText(596868), 0, 48, (row3Top), "", 0, 0)
-                controls(CInt(24)) = layout.MakePlot(_PlotSubType.OneGroup, 25, controls, row3Top, 0, 1, 1)
+                controls(CInt(24)) = layout.BuildScatterPlot(_PlotSubType.OneGroup, 25, controls, row3Top, 0, 1, 1)
 
                 controls(CInt(35)) = layout.FormatVertSpacer(-6)
 
@@ -366,7 +366,7 @@ Module FormLayout2
                 controls(CInt(40)) = layout.BuildSubHeading(StringTable2.GetText(596907), 600, headingTop, 0, 0)
 
                 controls(CInt(3)) = layout.BuildCheckBox(StringTable2.GetText(596948), 1, 49, row1Top, "", 0, 0)
-                controls(CInt(270)) = layout.MakeHistogramPlot(_HistoPlotSubType.Regular, 271, controls, row1Top)
+                controls(CInt(270)) = layout.BuildHistogram(_HistoPlotSubType.Regular, 271, controls, row1Top)
 
                 layout.Push(130, 220)
                 controls(CInt(262)) = layout.BuildHeading(StringTable2.GetText(544617), 0, 0, 0)

@@ -1290,7 +1290,7 @@ Module LayoutBuilder2
 				' Each options builder gets the whole array plus the slot number one past its own
 				' slot (85 here). No other line in this case assigns those follow-on slots: 85,
 				' 89, 274, 285, 342, 296, 304, 109, 358, 25 and 271.
-				i(84) = j.BuildHistogramOptions( _
+				i(84) = j.BuildHistogram( _
 					BRAVATRO.Enums._HistoPlotSubType.Regular, _
 					85, _
 					i, _
@@ -1305,7 +1305,7 @@ Module LayoutBuilder2
 						"", _
 						0, _
 						0)
-				i(88) = j.BuildProbabilityPlotOptions( _
+				i(88) = j.BuildProbabilityPlot( _
 					BRAVATRO.Enums._ProbPlotSubType.ManyGroups, _
 					89, _
 					i, _
@@ -1323,7 +1323,7 @@ Module LayoutBuilder2
 						"", _
 						0, _
 						0)
-				i(273) = j.BuildPlotOptions( _
+				i(273) = j.BuildScatterPlot( _
 					BRAVATRO.Enums._PlotSubType.OneGroup, _
 					274, _
 					i, _
@@ -1399,7 +1399,7 @@ Module LayoutBuilder2
 						0, _
 						0)
 
-				i(284) = j.BuildPlotOptions( _
+				i(284) = j.BuildScatterPlot( _
 					BRAVATRO.Enums._PlotSubType.ResidvsX, _
 					285, _
 					i, _
@@ -1418,7 +1418,7 @@ Module LayoutBuilder2
 						0, _
 						0)
 
-				i(341) = j.BuildPlotOptions( _
+				i(341) = j.BuildScatterPlot( _
 					BRAVATRO.Enums._PlotSubType.ResidvsX, _
 					342, _
 					i, _
@@ -1436,7 +1436,7 @@ Module LayoutBuilder2
 						"", _
 						0, _
 						0)
-				i(295) = j.BuildPlotOptions( _
+				i(295) = j.BuildScatterPlot( _
 					BRAVATRO.Enums._PlotSubType.ResidvsX, _
 					296, _
 					i, _
@@ -1454,7 +1454,7 @@ Module LayoutBuilder2
 						"", _
 						0, _
 						0)
-				i(303) = j.BuildPlotOptions( _
+				i(303) = j.BuildScatterPlot( _
 					BRAVATRO.Enums._PlotSubType.ResidvsX, _
 					304, _
 					i, _
@@ -1474,7 +1474,7 @@ Module LayoutBuilder2
 						"", _
 						0, _
 						0)
-				i(108) = j.BuildPlotOptions( _
+				i(108) = j.BuildScatterPlot( _
 					BRAVATRO.Enums._PlotSubType.ResidvsX, _
 					109, _
 					i, _
@@ -1492,7 +1492,7 @@ Module LayoutBuilder2
 						"", _
 						0, _
 						0)
-				i(357) = j.BuildPlotOptions( _
+				i(357) = j.BuildScatterPlot( _
 					BRAVATRO.Enums._PlotSubType.ResidvsX, _
 					358, _
 					i, _
@@ -1510,7 +1510,7 @@ Module LayoutBuilder2
 						"", _
 						0, _
 						0)
-				i(24) = j.BuildPlotOptions( _
+				i(24) = j.BuildScatterPlot( _
 					BRAVATRO.Enums._PlotSubType.OneGroup, _
 					25, _
 					i, _
@@ -1536,7 +1536,7 @@ Module LayoutBuilder2
 						"", _
 						0, _
 						0)
-				i(270) = j.BuildHistogramOptions( _
+				i(270) = j.BuildHistogram( _
 					BRAVATRO.Enums._HistoPlotSubType.Regular, _
 					271, _
 					i, _

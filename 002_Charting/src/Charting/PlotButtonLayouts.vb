@@ -37,7 +37,7 @@ Module PlotButtonLayouts
                 strScript(5) = VB6PRJ.FormatVertSpacer(10)
                 strScript(4) = VB6PRJ.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(544291), 0, 5, 278, 110, 0, 0, "", 0, 0, 0)
                 strScript(9) = VB6PRJ.BuildHeading(StringTable2.GetText(139230), 0, 0, 0)
-                strScript(6) = VB6PRJ.SubScriptPlot_2(Enums._ContourSubType.Plot, 7, strScript, 0)
+                strScript(6) = VB6PRJ.BuildContourPlot(Enums._ContourSubType.Plot, 7, strScript, 0)
 
             Case Is = 76
 
@@ -60,7 +60,7 @@ Module PlotButtonLayouts
                 strScript(4) = VB6PRJ.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(544291), 0, 5, 278, 0, 0, 0, "", 0, 0, 0)
                 strScript(11) = VB6PRJ.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(541443), 0, 4, 285, 0, 0, 0, "", 0, 0, 0)
                 strScript(12) = VB6PRJ.BuildHeading(StringTable2.GetText(338204), 0, 0, 0)
-                strScript(10) = VB6PRJ.SubScriptPlot_6(Enums._HistoPlotSubType.Regular, 7, strScript, 0)
+                strScript(10) = VB6PRJ.BuildHistogram(Enums._HistoPlotSubType.Regular, 7, strScript, 0)
 
             Case Is = 79
 

@@ -107,7 +107,7 @@ Module PlotPageBuilder
                 theButtons(52) = tempVar.BuildCheckBox(StringTable2.GetText(645052), 0, 108, 0, "", 0, 0)
                 ' The helper receives the whole array and the index 25. No other statement in this
                 ' case assigns slot 25, so keep it free.
-                theButtons(24) = tempVar.Histogram(Enums._HistoPlotSubType.Regular, 25, theButtons, 0)
+                theButtons(24) = tempVar.BuildHistogram(Enums._HistoPlotSubType.Regular, 25, theButtons, 0)
                 tempVar.NewPage()
                 tempVar.BeginPanel(330)
                 theButtons(48) = tempVar.BuildCheckBox(StringTable2.GetText(645111), 1, 108, 0, "", 0, 0)
@@ -115,14 +115,14 @@ Module PlotPageBuilder
                 theButtons(54) = tempVar.BuildCheckBox(StringTable2.GetText(645245), 0, 108, 0, "", 0, 0)
                 ' The index 29 goes to ProbPlot with the array. Slot 29 is not assigned elsewhere
                 ' in this case.
-                theButtons(28) = tempVar.ProbPlot(Enums._ProbPlotSubType.FromProcedure, 29, theButtons, 0, 0)
+                theButtons(28) = tempVar.BuildProbabilityPlot(Enums._ProbPlotSubType.FromProcedure, 29, theButtons, 0, 0)
 
                 tempVar.BeginPanel(35)
                 theButtons(49) = tempVar.BuildCheckBox(StringTable2.GetText(645316), 1, 108, 0, "", 0, 0)
 
                 ' The index 42 goes to Plot with the array. Slot 42 is not assigned elsewhere in
                 ' this case.
-                theButtons(41) = tempVar.Plot(Enums._PlotSubType.BoxCoxLambda, 42, theButtons, 0, 0, 1, 1)
+                theButtons(41) = tempVar.BuildScatterPlot(Enums._PlotSubType.BoxCoxLambda, 42, theButtons, 0, 0, 1, 1)
 
                 tempVar.Push(170, 250, True)
                 theButtons(43) = tempVar.BuildHeading(StringTable2.GetText(645341), 0, 0, 0)
@@ -214,18 +214,18 @@ Module PlotPageBuilder
                 theButtons(47) = tempVar.BuildCheckBox(StringTable2.GetText(644946), 1, 108, 0, "", 0, 0)
                 theButtons(51) = tempVar.BuildCheckBox(StringTable2.GetText(644999), 1, 108, 0, "", 0, 0)
                 theButtons(52) = tempVar.BuildCheckBox(StringTable2.GetText(645052), 0, 108, 0, "", 0, 0)
-                theButtons(24) = tempVar.Histogram(Enums._HistoPlotSubType.Regular, 25, theButtons, 0)
+                theButtons(24) = tempVar.BuildHistogram(Enums._HistoPlotSubType.Regular, 25, theButtons, 0)
                 tempVar.NewPage()
                 tempVar.BeginPanel(330)
                 theButtons(48) = tempVar.BuildCheckBox(StringTable2.GetText(645111), 1, 108, 0, "", 0, 0)
                 theButtons(53) = tempVar.BuildCheckBox(StringTable2.GetText(645178), 1, 108, 0, "", 0, 0)
                 theButtons(54) = tempVar.BuildCheckBox(StringTable2.GetText(645245), 0, 108, 0, "", 0, 0)
-                theButtons(28) = tempVar.ProbPlot(Enums._ProbPlotSubType.FromProcedure, 29, theButtons, 0, 0)
+                theButtons(28) = tempVar.BuildProbabilityPlot(Enums._ProbPlotSubType.FromProcedure, 29, theButtons, 0, 0)
 
                 tempVar.BeginPanel(35)
                 theButtons(49) = tempVar.BuildCheckBox(StringTable2.GetText(645316), 1, 108, 0, "", 0, 0)
 
-                theButtons(41) = tempVar.Plot(Enums._PlotSubType.BoxCoxLambda, 42, theButtons, 0, 0, 1, 1)
+                theButtons(41) = tempVar.BuildScatterPlot(Enums._PlotSubType.BoxCoxLambda, 42, theButtons, 0, 0, 1, 1)
 
                 tempVar.Push(170, 250, True)
                 theButtons(43) = tempVar.BuildHeading(StringTable2.GetText(645341), 0, 0, 0)
@@ -312,19 +312,19 @@ Module PlotPageBuilder
                 theButtons(47) = tempVar.BuildCheckBox(StringTable2.GetText(644946), 1, 108, 0, "", 0, 0)
                 theButtons(51) = tempVar.BuildCheckBox(StringTable2.GetText(644999), 1, 108, 0, "", 0, 0)
                 theButtons(52) = tempVar.BuildCheckBox(StringTable2.GetText(645052), 0, 108, 0, "", 0, 0)
-                theButtons(24) = tempVar.Histogram(Enums._HistoPlotSubType.Regular, 25, theButtons, 0)
+                theButtons(24) = tempVar.BuildHistogram(Enums._HistoPlotSubType.Regular, 25, theButtons, 0)
                 tempVar.NewPage()
                 tempVar.BeginPanel(330)
                 theButtons(48) = tempVar.BuildCheckBox(StringTable2.GetText(645111), 1, 108, 0, "", 0, 0)
                 theButtons(53) = tempVar.BuildCheckBox(StringTable2.GetText(645178), 1, 108, 0, "", 0, 0)
                 theButtons(54) = tempVar.BuildCheckBox(StringTable2.GetText(645245), 0, 108, 0, "", 0, 0)
-                theButtons(28) = tempVar.ProbPlot(Enums._ProbPlotSubType.FromProcedure, 29, theButtons, 0, 0)
+                theButtons(28) = tempVar.BuildProbabilityPlot(Enums._ProbPlotSubType.FromProcedure, 29, theButtons, 0, 0)
 
                 tempVar.BeginPanel(35)
                 ' The check box text here is 646619, not the 645316 used in cases 300 and 301.
                 theButtons(49) = tempVar.BuildCheckBox(StringTable2.GetText(646619), 1, 108, 0, "", 0, 0)
 
-                theButtons(41) = tempVar.Plot(Enums._PlotSubType.BoxCoxLambda, 42, theButtons, 0, 0, 1, 1)
+                theButtons(41) = tempVar.BuildScatterPlot(Enums._PlotSubType.BoxCoxLambda, 42, theButtons, 0, 0, 1, 1)
 
                 tempVar.Push(170, 250, True)
                 theButtons(43) = tempVar.BuildHeading(StringTable2.GetText(645341), 0, 0, 0)
@@ -395,17 +395,17 @@ Module PlotPageBuilder
                 theButtons(136) = tempVar.BuildCheckBox(StringTable2.GetText(588731), 1, 226, 0, "", 0, 0)
                 ' The index 138 goes to Plot with the array. Slot 138 is not assigned elsewhere in
                 ' this case.
-                theButtons(137) = tempVar.Plot(Enums._PlotSubType.OneGroupTrendLine, 138, theButtons, 0, 0, 0, 0)
+                theButtons(137) = tempVar.BuildScatterPlot(Enums._PlotSubType.OneGroupTrendLine, 138, theButtons, 0, 0, 0, 0)
                 theButtons(139) = tempVar.BuildHeading(StringTable2.GetText(647550), 0, 0, 0)
                 ' From here each check box is followed by the plot helper it goes with. Each later
                 ' pair starts with NewPage and BeginPanel, with the panel values 230 and 440.
                 tempVar.NewTable()
                 theButtons(76) = tempVar.BuildCheckBox(StringTable2.GetText(39110), 1, 108, 0, "", 0, 0)
-                theButtons(24) = tempVar.Histogram(Enums._HistoPlotSubType.Regular, 25, theButtons, 0)
+                theButtons(24) = tempVar.BuildHistogram(Enums._HistoPlotSubType.Regular, 25, theButtons, 0)
                 tempVar.NewPage()
                 tempVar.BeginPanel(230)
                 theButtons(77) = tempVar.BuildCheckBox(StringTable2.GetText(426899), 1, 108, 0, "", 0, 0)
-                theButtons(28) = tempVar.ProbPlot(Enums._ProbPlotSubType.ManyGroups, 29, theButtons, 0, 0)
+                theButtons(28) = tempVar.BuildProbabilityPlot(Enums._ProbPlotSubType.ManyGroups, 29, theButtons, 0, 0)
                 tempVar.NewPage()
                 tempVar.BeginPanel(440)
                 theButtons(78) = tempVar.BuildCheckBox(StringTable2.GetText(38951), 1, 108, 0, "", 0, 0)
@@ -730,28 +730,28 @@ Module PlotPageBuilder
                 theButtons(25) = tempVar.BuildCheckBox(StringTable2.GetText(623931), 0, 226, 0, "", 0, 0)
                 ' The index 35 goes to PlotFit with the array. Slot 35 is not assigned elsewhere
                 ' in this case.
-                theButtons(34) = tempVar.PlotFit(Enums._PlotSubType.MichaelisMenten, 35, theButtons, 0, 0, 0)
+                theButtons(34) = tempVar.BuildScatterPlot(Enums._PlotSubType.MichaelisMenten, 35, theButtons, 0, 0, 0)
                 theButtons(27) = tempVar.BuildCheckBox(StringTable2.GetText(623988), 1, 226, 0, "", 0, 0)
                 ' The index 39 goes to Plot with the array. Slot 39 is not assigned elsewhere in
                 ' this case.
-                theButtons(38) = tempVar.Plot(Enums._PlotSubType.ResidvsX, 39, theButtons, 0, 0, 1, 1)
+                theButtons(38) = tempVar.BuildScatterPlot(Enums._PlotSubType.ResidvsX, 39, theButtons, 0, 0, 1, 1)
                 theButtons(29) = tempVar.BuildCheckBox(StringTable2.GetText(624021), 0, 226, 0, "", 0, 0)
-                theButtons(132) = tempVar.ProbPlot(Enums._ProbPlotSubType.WithDataLabels, 133, theButtons, 0, 0)
+                theButtons(132) = tempVar.BuildProbabilityPlot(Enums._ProbPlotSubType.WithDataLabels, 133, theButtons, 0, 0)
                 theButtons(135) = tempVar.BuildLabelTitle(StringTable2.GetText(601456), 0, 0, 0, 0)
                 ' The index 52 goes to Histogram with the array. Slot 52 is not assigned elsewhere
                 ' in this case.
-                theButtons(51) = tempVar.Histogram(Enums._HistoPlotSubType.Regular, 52, theButtons, 0)
+                theButtons(51) = tempVar.BuildHistogram(Enums._HistoPlotSubType.Regular, 52, theButtons, 0)
                 tempVar.NewPage()
                 tempVar.BeginPanel(328)
                 theButtons(62) = tempVar.BuildCheckBox(StringTable2.GetText(624060), 0, 226, 0, "", 0, 0)
                 theButtons(26) = tempVar.BuildCheckBox(StringTable2.GetText(624125), 0, 226, 0, "", 0, 0)
                 ' The second column repeats the PlotFit, Plot and ProbPlot helpers with the
                 ' indices 147, 139 and 143.
-                theButtons(146) = tempVar.PlotFit(Enums._PlotSubType.MichaelisMenten, 147, theButtons, 0, 0, 0)
+                theButtons(146) = tempVar.BuildScatterPlot(Enums._PlotSubType.MichaelisMenten, 147, theButtons, 0, 0, 0)
                 theButtons(28) = tempVar.BuildCheckBox(StringTable2.GetText(624194), 0, 226, 0, "", 0, 0)
-                theButtons(137) = tempVar.Plot(Enums._PlotSubType.ResidvsX, 139, theButtons, 0, 0, 1, 1)
+                theButtons(137) = tempVar.BuildScatterPlot(Enums._PlotSubType.ResidvsX, 139, theButtons, 0, 0, 1, 1)
                 theButtons(30) = tempVar.BuildCheckBox(StringTable2.GetText(624241), 0, 226, 0, "", 0, 0)
-                theButtons(142) = tempVar.ProbPlot(Enums._ProbPlotSubType.WithDataLabels, 143, theButtons, 0, 0)
+                theButtons(142) = tempVar.BuildProbabilityPlot(Enums._ProbPlotSubType.WithDataLabels, 143, theButtons, 0, 0)
                 tempVar.Push(215, 110)
                 theButtons(101) = tempVar.BuildHeading(StringTable2.GetText(595985), 0, 0, 0)
                 theButtons(102) = tempVar.BuildSubHeading(StringTable2.GetText(601634), 0, 0, 0, 0)
@@ -851,27 +851,27 @@ Module PlotPageBuilder
                 theButtons(12) = tempVar.BuildCheckBox(StringTable2.GetText(62897), 1, 108, 0, "", 0, 0)
                 ' The index 61 goes to PlotGroup with the array. Slot 61 is not assigned elsewhere
                 ' in this case.
-                theButtons(60) = tempVar.PlotGroup(Enums._PlotSubType.OneGroup, 61, theButtons, 0, 0, 1, 1)
+                theButtons(60) = tempVar.BuildScatterPlot(Enums._PlotSubType.OneGroup, 61, theButtons, 0, 0, 1, 1)
                 tempVar.NewPage()
                 tempVar.BeginPanel(200)
                 theButtons(63) = tempVar.BuildCheckBox(StringTable2.GetText(39110), 1, 108, 0, "", 0, 0)
-                theButtons(24) = tempVar.Histogram(Enums._HistoPlotSubType.Regular, 25, theButtons, 0)
+                theButtons(24) = tempVar.BuildHistogram(Enums._HistoPlotSubType.Regular, 25, theButtons, 0)
                 tempVar.NewPage()
                 tempVar.BeginPanel(355)
                 theButtons(64) = tempVar.BuildCheckBox(StringTable2.GetText(426899), 1, 108, 0, "", 0, 0)
-                theButtons(28) = tempVar.ProbPlot(Enums._ProbPlotSubType.FromProcedure, 29, theButtons, 0, 0)
+                theButtons(28) = tempVar.BuildProbabilityPlot(Enums._ProbPlotSubType.FromProcedure, 29, theButtons, 0, 0)
                 tempVar.NewPage()
                 tempVar.BeginPanel(510)
                 theButtons(65) = tempVar.BuildCheckBox(StringTable2.GetText(81228), 1, 108, 0, "", 0, 0)
-                theButtons(35) = tempVar.Plot(Enums._PlotSubType.DiagonalLine, 36, theButtons, 0, 0, 1, 1)
+                theButtons(35) = tempVar.BuildScatterPlot(Enums._PlotSubType.DiagonalLine, 36, theButtons, 0, 0, 1, 1)
                 theButtons(73) = tempVar.BuildHeading(StringTable2.GetText(651884), 0, 0, 0)
                 tempVar.BeginPanel(35)
                 theButtons(66) = tempVar.BuildCheckBox(StringTable2.GetText(62897), 1, 108, 0, "", 0, 0)
-                theButtons(67) = tempVar.PlotGroup(Enums._PlotSubType.ManyGroups, 68, theButtons, 0, 0, 1, 1)
+                theButtons(67) = tempVar.BuildScatterPlot(Enums._PlotSubType.ManyGroups, 68, theButtons, 0, 0, 1, 1)
                 theButtons(72) = tempVar.BuildHeading(StringTable2.GetText(651953), 0, 0, 0)
                 tempVar.BeginPanel(35)
                 theButtons(69) = tempVar.BuildCheckBox(StringTable2.GetText(62897), 1, 108, 0, "", 0, 0)
-                theButtons(70) = tempVar.PlotGroup(Enums._PlotSubType.ManyGroups, 71, theButtons, 0, 0, 1, 1)
+                theButtons(70) = tempVar.BuildScatterPlot(Enums._PlotSubType.ManyGroups, 71, theButtons, 0, 0, 1, 1)
 
             ' numberOfButtons is 250. The highest slot used is 246.
             Case 308
@@ -997,14 +997,14 @@ Module PlotPageBuilder
                 theButtons(100) = tempVar.BuildCheckBox(StringTable2.GetText(653007), 1, 226, 0, "", 0, 0)
                 ' The index 102 goes to PlotMany with the array. Slot 102 is not assigned
                 ' elsewhere in this case.
-                theButtons(101) = tempVar.PlotMany(Enums._PlotSubType.ManyGroups, 102, theButtons, 0, 0, 0, 0)
+                theButtons(101) = tempVar.BuildScatterPlot(Enums._PlotSubType.ManyGroups, 102, theButtons, 0, 0, 0, 0)
                 theButtons(116) = tempVar.FormatVertSpacer(-15)
                 theButtons(106) = tempVar.BuildCheckBox(StringTable2.GetText(653068), 1, 2266, 0, "", 0, 0)
                 tempVar.NewSpine()
                 tempVar.NewPage()
                 tempVar.BeginPanel(300)
                 theButtons(103) = tempVar.BuildCheckBox(StringTable2.GetText(653167), 1, 226, 0, "", 0, 0)
-                theButtons(104) = tempVar.Plot(Enums._PlotSubType.ResidvsX, 105, theButtons, 0, 0, 0, 0)
+                theButtons(104) = tempVar.BuildScatterPlot(Enums._PlotSubType.ResidvsX, 105, theButtons, 0, 0, 0, 0)
                 tempVar.EndSpine()
                 theButtons(241) = tempVar.BuildHeading(StringTable2.GetText(653222), 0, 0, 0)
                 tempVar.NewTable()
@@ -1012,16 +1012,16 @@ Module PlotPageBuilder
                 theButtons(107) = tempVar.BuildCheckBox(StringTable2.GetText(81228), 1, 226, 0, StringTable2.GetText(653273), 0, 0)
                 ' The index 109 goes to Plot with the array. Slot 109 is not assigned elsewhere in
                 ' this case.
-                theButtons(108) = tempVar.Plot(Enums._PlotSubType.ResidvsX, 109, theButtons, 0, 0, 1, 0)
+                theButtons(108) = tempVar.BuildScatterPlot(Enums._PlotSubType.ResidvsX, 109, theButtons, 0, 0, 1, 0)
                 tempVar.NewSpine()
                 tempVar.NewPage()
                 tempVar.BeginPanel(242)
                 theButtons(110) = tempVar.BuildCheckBox(StringTable2.GetText(39110), 1, 226, 0, "", 0, 0)
-                theButtons(111) = tempVar.Histogram(Enums._HistoPlotSubType.Regular, 112, theButtons, 0)
+                theButtons(111) = tempVar.BuildHistogram(Enums._HistoPlotSubType.Regular, 112, theButtons, 0)
                 tempVar.NewPage()
                 tempVar.BeginPanel(450)
                 theButtons(113) = tempVar.BuildCheckBox(StringTable2.GetText(653346), 1, 226, 0, "", 0, 0)
-                theButtons(114) = tempVar.ProbPlot(Enums._ProbPlotSubType.FromProcedure, 115, theButtons, 0, 0)
+                theButtons(114) = tempVar.BuildProbabilityPlot(Enums._ProbPlotSubType.FromProcedure, 115, theButtons, 0, 0)
                 tempVar.EndSpine()
                 theButtons(243) = tempVar.BuildSubHeading(StringTable2.GetText(653393), 0, 0, 0, 0)
                 theButtons(120) = tempVar.BuildCheckBox(StringTable2.GetText(653551), 1, 226, 0, "", 0, 0)

@@ -126,7 +126,7 @@ Module ProbPlotDialogs
             items(21) = layout.BuildCheckBox(StringTable2.GetText(337202), 1, 226, 0, "", 0, 0)
 
             'Distribution if Html type
-            items(22) = layout.BuildProbPlotOption(BRAVATRO.Enums._ProbPlotSubType.Normal, 23, items, 0, 1)
+            items(22) = layout.BuildProbabilityPlot(BRAVATRO.Enums._ProbPlotSubType.Normal, 23, items, 0, 1)
             ' Only the first cell of each row moves the HTML cell right. The third cell ends the
             ' row with HtmlCellNextLine.
             layout.HtmlCellGoRight() 'Html cell go right
@@ -136,13 +136,13 @@ Module ProbPlotDialogs
             items(24) = layout.BuildCheckBox(StringTable2.GetText(423773), 1, 226, secondColumn, "", 0, 0)
 
             'Distribution if Html type
-            items(25) = layout.BuildProbPlotOption(BRAVATRO.Enums._ProbPlotSubType.Weibull, 26, items, secondColumn, 1)
+            items(25) = layout.BuildProbabilityPlot(BRAVATRO.Enums._ProbPlotSubType.Weibull, 26, items, secondColumn, 1)
             layout.NewCell() 'new Cell
 
             items(27) = layout.BuildCheckBox(StringTable2.GetText(533429), 1, 226, thirdColumn, "", 0, 0)
 
             'Distribution if Html type
-            items(28) = layout.BuildProbPlotOption(BRAVATRO.Enums._ProbPlotSubType.LogNormal, 29, items, thirdColumn, 1)
+            items(28) = layout.BuildProbabilityPlot(BRAVATRO.Enums._ProbPlotSubType.LogNormal, 29, items, thirdColumn, 1)
 
             layout.HtmlCellNextLine() 'Html cell go neXt line
             layout.NewRow() 'new Row
@@ -150,20 +150,20 @@ Module ProbPlotDialogs
             items(30) = layout.BuildCheckBox(StringTable2.GetText(533355), 0, 226, 0, "", 0, 0)
 
             'Distribution if Html type
-            items(31) = layout.BuildProbPlotOption(BRAVATRO.Enums._ProbPlotSubType.Exponential, 32, items, 0, 1)
+            items(31) = layout.BuildProbabilityPlot(BRAVATRO.Enums._ProbPlotSubType.Exponential, 32, items, 0, 1)
             layout.HtmlCellGoRight() 'Html cell go right
 
             layout.NewCell() 'new Cell
             items(33) = layout.BuildCheckBox(StringTable2.GetText(533414), 0, 226, secondColumn, "", 0, 0)
 
             'Distribution if Html type
-            items(34) = layout.BuildProbPlotOption(BRAVATRO.Enums._ProbPlotSubType.Uniform, 35, items, secondColumn, 1)
+            items(34) = layout.BuildProbabilityPlot(BRAVATRO.Enums._ProbPlotSubType.Uniform, 35, items, secondColumn, 1)
 
             layout.NewCell() 'new Cell
             items(36) = layout.BuildCheckBox(StringTable2.GetText(533391), 0, 226, thirdColumn, "", 0, 0)
 
             'Distribution if Html type
-            items(37) = layout.BuildProbPlotOption(BRAVATRO.Enums._ProbPlotSubType.HalfNormal, 38, items, thirdColumn, 1)
+            items(37) = layout.BuildProbabilityPlot(BRAVATRO.Enums._ProbPlotSubType.HalfNormal, 38, items, thirdColumn, 1)
 
             layout.HtmlCellNextLine() 'Html cell go neXt line
             layout.NewRow() 'new Row
@@ -176,7 +176,7 @@ Module ProbPlotDialogs
             items(18) = layout.BuildCombo(BRAVATRO.Enums._ButtonType.Combo_4, StringTable2.GetText(425464), StringTable2.GetText(28068), 1529, 2296, 90, 0, 0, "", 0, 0, 0)
 
             'Distribution if Html type
-            items(40) = layout.BuildProbPlotOption(BRAVATRO.Enums._ProbPlotSubType.Gamma, 41, items, 0, 1)
+            items(40) = layout.BuildProbabilityPlot(BRAVATRO.Enums._ProbPlotSubType.Gamma, 41, items, 0, 1)
             layout.NewCell() 'new Cell
             items(42) = layout.BuildCheckBox(StringTable2.GetText(423462), 0, 226, chiSquareColumn, StringTable2.GetText(674152), 0, 0)
 
@@ -184,7 +184,7 @@ Module ProbPlotDialogs
             items(19) = layout.BuildCombo(BRAVATRO.Enums._ButtonType.Combo_4, StringTable2.GetText(425505), StringTable2.GetText(28068), 1530, 2297, 90, chiSquareColumn - 3, 0, "", 0, 0, 0)
 
             'Distribution if Html type
-            items(43) = layout.BuildProbPlotOption(BRAVATRO.Enums._ProbPlotSubType.ChiSquare, 44, items, chiSquareColumn, 1)
+            items(43) = layout.BuildProbabilityPlot(BRAVATRO.Enums._ProbPlotSubType.ChiSquare, 44, items, chiSquareColumn, 1)
         End If
 
     End Sub

@@ -272,7 +272,7 @@ Module ScreenBuilder2
                 buttons(128) = layout.BuildList(BRAVATRO.Enums._ButtonType.List_1, StringTable2.GetText(541604), 1, 141, 259, 0, 0, 0, "", 0, 0, 0)
                 buttons(113) = layout.FormatVertSpacer(15)
                 buttons(76) = layout.BuildCheckBox(StringTable2.GetText(635283), 1, 226, 0, "", 0, 0)
-                buttons(94) = layout.FormatPlotLine(BRAVATRO.Enums._PlotSubType.ManyGroupsConnected, 95, buttons, 0, 0, 1, 1)
+                buttons(94) = layout.BuildScatterPlot(BRAVATRO.Enums._PlotSubType.ManyGroupsConnected, 95, buttons, 0, 0, 1, 1)
         End Select
     End Sub
 End Module

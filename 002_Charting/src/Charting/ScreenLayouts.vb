@@ -879,7 +879,7 @@ Namespace Charting
                         DS(20) = .BuildCheckBox(StringTable2.GetText(546991), 0, 226, 0, "", 0, 0)
                         ' Passed 46, which is not assigned anywhere else in this Case; neither is
                         ' 44.
-                        DS(45) = .FormatPlotButtonLine(BRAVATRO.Enums._PlotSubType.ManyGroups, 46, DS, 0, 0, 1, 1)
+                        DS(45) = .BuildScatterPlot(BRAVATRO.Enums._PlotSubType.ManyGroups, 46, DS, 0, 0, 1, 1)
                         DS(41) = .BuildCheckBox(StringTable2.GetText(547022), 1, 326, 0, "", 0, 0)
                         DS(42) = .BuildCheckBox(StringTable2.GetText(547055), 1, 1654, 0, "", 0, 0)
                         .Push(185, 200)
