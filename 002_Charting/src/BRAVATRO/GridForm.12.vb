@@ -36,7 +36,7 @@ Partial Public NotInheritable Class GridForm
                     ' Only a native file that is not an example is written directly. Every other
                     ' type goes through Save As.
                     If ReportSettings.ReportLayout.Type = ValueModule._FileList.RENLEVO_8 And Not ReportSettings.ReportLayout.IsExample Then
-                        ExportHelpers.SaveToDisk(FileName, _isLocked, False)
+                        ExportHelpers.WriteLibrary(FileName, _isLocked, False)
                     Else
                         SaveCurrentFile = SaveFileAs(ImportSettings.DataSection.Standard)
                     End If

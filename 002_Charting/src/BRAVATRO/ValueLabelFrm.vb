@@ -152,13 +152,13 @@ Partial Public NotInheritable Class ValueLabelFrm
 
         With Charting.AppContext.ChartFormFactory.GridForm
             ' Saved lists are numbered from 1.
-            For I = 1 To .WorkbookState.NumValueLabelLists
-                ListNamesBox.Items.Add(.WorkbookState.ValueLabelLists(I).Name)
+            For I = 1 To .WorkbookState.LabelCount
+                ListNamesBox.Items.Add(.WorkbookState.LabelLists(I).Name)
             Next I
 
             ' This selects the extra leading entry, not the first saved list. With no saved lists,
             ' nothing is selected even though that entry exists.
-            If .WorkbookState.NumValueLabelLists > 0 Then _
+            If .WorkbookState.LabelCount > 0 Then _
                 ListNamesBox.SelectedIndex = 0
         End With
 
@@ -176,14 +176,14 @@ Partial Public NotInheritable Class ValueLabelFrm
 
             Case ImportSettings.LabelSource.ListColumn
                 With Charting.AppContext.ChartFormFactory.GridForm
-                    For J = 1 To .WorkbookState.NumValueLabelLists
+                    For J = 1 To .WorkbookState.LabelCount
                         ' Names match case-insensitively. If no name matches, the selection made
                         ' above stays and the grid is left unfilled.
-                        If UCase(LabelSpec) = UCase(.WorkbookState.ValueLabelLists(J).Name) Then
+                        If UCase(LabelSpec) = UCase(.WorkbookState.LabelLists(J).Name) Then
                             ' Maps the 1-based list number to its position in the box, counting
                             ' the extra leading entry.
                             ListNamesBox.SelectedIndex = J - _arrayBase
-                            PutListOnSheet(.WorkbookState.ValueLabelLists(J))
+                            PutListOnSheet(.WorkbookState.LabelLists(J))
                             Exit For
                         End If
                     Next J
@@ -278,15 +278,15 @@ Partial Public NotInheritable Class ValueLabelFrm
         Dim I As Integer
 
         With Charting.AppContext.ChartFormFactory.GridForm
-            For I = 1 To .WorkbookState.NumValueLabelLists
-                ListNamesBox.Items.Add(.WorkbookState.ValueLabelLists(I).Name)
+            For I = 1 To .WorkbookState.LabelCount
+                ListNamesBox.Items.Add(.WorkbookState.LabelLists(I).Name)
             Next I
 
-            If .WorkbookState.NumValueLabelLists > 0 Then
+            If .WorkbookState.LabelCount > 0 Then
                 ListNamesBox.SelectedIndex = 0
                 ' Keeps the grid in step with the selected entry: position 0 with base 1 is list
                 ' 1.
-                PutListOnSheet(.WorkbookState.ValueLabelLists(1))
+                PutListOnSheet(.WorkbookState.LabelLists(1))
             End If
         End With
 

@@ -133,7 +133,7 @@ Friend NotInheritable Class PasteUndoAction : Inherits UndoAction
                         LineOffset += 1
 
                         If LineOffset Mod 1000 = 0 Then
-                            Call ExportHelpers.WriteToStatusWindow(StringTable2.GetText(1236621) & CStr(PasteRange.Row + LineOffset), True, True)
+                            Call ExportHelpers.ShowStatus(StringTable2.GetText(1236621) & CStr(PasteRange.Row + LineOffset), True, True)
                         End If
 
                         ' Each line is split again here, so a ragged line writes only as many
@@ -160,7 +160,7 @@ Friend NotInheritable Class PasteUndoAction : Inherits UndoAction
                         ' Progress here is keyed on li, so the count restarts for every repeated
                         ' block.
                         If li Mod 100 = 0 Then
-                            Call ExportHelpers.WriteToStatusWindow(StringTable2.GetText(1236646) & CStr(PasteRange.Column + LineOffset), True, True)
+                            Call ExportHelpers.ShowStatus(StringTable2.GetText(1236646) & CStr(PasteRange.Column + LineOffset), True, True)
                         End If
                         'get columns
                         ClipRowCount = LineParser.GetColumnCount(clipLine(li), StringTable2.GetText(171779), clipCell)
@@ -184,7 +184,7 @@ Friend NotInheritable Class PasteUndoAction : Inherits UndoAction
             End If
 
             ' The status line and cursor are reset only when every write succeeded.
-            Call ExportHelpers.WriteToStatusWindow("", False, False)
+            Call ExportHelpers.ShowStatus("", False, False)
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         Catch ex As Exception
         End Try

@@ -7,13 +7,13 @@ Partial Module ExportHelpers
     Public Sub WriteValueLabels(ByVal file As DataFile)
         Dim setIndex, labelIndex As Integer
         Dim form As BRAVATRO.GridForm = AppContext.ChartFormFactory.ActiveForm
-        file.Write(form.WorkbookState.LabelSetCount)
-        For setIndex = 1 To form.WorkbookState.LabelSetCount
-            file.Write(form.WorkbookState.LabelSets(setIndex).Name)
-            file.Write(form.WorkbookState.LabelSets(setIndex).NumValueLabels)
-            For labelIndex = 1 To form.WorkbookState.LabelSets(setIndex).NumValueLabels
-                file.Write(form.WorkbookState.LabelSets(setIndex).Values(labelIndex))
-                file.Write(form.WorkbookState.LabelSets(setIndex).Labels(labelIndex))
+        file.Write(form.WorkbookState.LabelCount)
+        For setIndex = 1 To form.WorkbookState.LabelCount
+            file.Write(form.WorkbookState.LabelLists(setIndex).Name)
+            file.Write(form.WorkbookState.LabelLists(setIndex).NumValueLabels)
+            For labelIndex = 1 To form.WorkbookState.LabelLists(setIndex).NumValueLabels
+                file.Write(CStr(form.WorkbookState.LabelLists(setIndex).Values(labelIndex)))
+                file.Write(form.WorkbookState.LabelLists(setIndex).Labels(labelIndex))
             Next labelIndex
         Next setIndex
     End Sub
@@ -250,8 +250,9 @@ Partial Module ExportHelpers
         file.Write(ReportSettings.SheetState.OutputColumnCount)
         file.Write(ReportSettings.SheetState.OutputRowCount)
         If Not ReportSettings.SheetState.UseSummary Then
-            For row = 1 To rowCount
-                For column = 1 To columnCount
+            ' As many cells as the counts above say, which is what the reader takes.
+            For row = 1 To ReportSettings.SheetState.OutputRowCount
+                For column = 1 To ReportSettings.SheetState.OutputColumnCount
                     WriteVariant(file, GetCellValue(AppContext.ChartFormFactory.ActiveForm.DataSheet, row, column))
                 Next column
             Next row

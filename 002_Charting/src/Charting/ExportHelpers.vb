@@ -183,7 +183,7 @@ Partial Module ExportHelpers
             AppContext.ChartFormFactory.ActiveForm().FpSpread1().SuspendLayout()
             Cursor.Current = Cursors.WaitCursor
 
-            ReadCellValues(f, s_SuspendCalcService)
+            WriteGridCells(f)
 
             AppContext.ChartFormFactory.ActiveForm().FpSpread1().SuspendLayout()
 

@@ -15,12 +15,12 @@ Partial Module LabelHelpers
     Public Sub AddValueLabelList(Optional ByVal sLabelName As String = "")
 
         With AppContext.ChartFormFactory.ActiveForm()
-            .WorkbookState.NumValueLabels = .WorkbookState.NumValueLabels + 1
-            ReDim Preserve .WorkbookState.ValueLabelList(.WorkbookState.NumValueLabels)
+            .WorkbookState.LabelCount = .WorkbookState.LabelCount + 1
+            ReDim Preserve .WorkbookState.LabelLists(.WorkbookState.LabelCount)
         End With
         ' This indexes the entry that the ReDim just added, so it relies on the count being raised
         ' first.
-        With AppContext.ChartFormFactory.ActiveForm().WorkbookState.ValueLabelList(AppContext.ChartFormFactory.ActiveForm().WorkbookState.NumValueLabels)
+        With AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelLists(AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelCount)
             ' An empty name means the list gets a generated name instead.
             If (sLabelName <> "") Then
                 .Name = sLabelName
@@ -130,13 +130,13 @@ Partial Module LabelHelpers
             Case ImportSettings.LabelSource.ListColumn
                 Dim Iter As Integer, Iter2 As Integer
                 With AppContext.ChartFormFactory.ActiveForm()
-                    For Iter = 1 To .WorkbookState.NumValueLabels
+                    For Iter = 1 To .WorkbookState.LabelCount
                         ' List names match regardless of case. A later list with the same name is
                         ' only searched when an earlier one has no matching value.
-                        If UCase$(ValueLabel) = UCase$(.WorkbookState.ValueLabelList(Iter).Name) Then
-                            For Iter2 = 1 To .WorkbookState.ValueLabelList(Iter).NumValueLabels
-                                If (StatisticsFunctions.AreVariantsEqual(VarFactor.Var.DataType, LookupValueLabel, .WorkbookState.ValueLabelList(Iter).Values(Iter2))) Then
-                                    LookupValueLabel = .WorkbookState.ValueLabelList(Iter).Labels(Iter2)
+                        If UCase$(ValueLabel) = UCase$(.WorkbookState.LabelLists(Iter).Name) Then
+                            For Iter2 = 1 To .WorkbookState.LabelLists(Iter).NumValueLabels
+                                If (StatisticsFunctions.AreVariantsEqual(VarFactor.Var.DataType, LookupValueLabel, .WorkbookState.LabelLists(Iter).Values(Iter2))) Then
+                                    LookupValueLabel = .WorkbookState.LabelLists(Iter).Labels(Iter2)
                                     Exit Function
                                 End If
                             Next
