@@ -233,7 +233,7 @@ Partial Public NotInheritable Class GridForm
 			
             ' ReDim to (0) leaves a one-element array while the count reads zero.
             TransformTable.VariableCount = 0
-            ReDim TransformTable.Variables(0)
+            ReDim TransformTable.Items(0)
             TransformTable.IsSorted = False
             TransformTable.IsFiltered = False
             TransformTable.IsModified = False

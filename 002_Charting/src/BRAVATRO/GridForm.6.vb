@@ -218,7 +218,7 @@ Namespace BRAVATRO
                   End If
                   If (CellArray.Row = -1 And Not CellArray.Column = -1) Then
                      'columns are selected, insert columns
-                     InsertColAction = New InsertColumnsUndoAction
+                     InsertColAction = New InsertColumnsUndoAction(CellArray.Column, CellArray.ColumnCount)
                      GetSpread().UndoManager.PerformUndoAction(InsertColAction)
                      Exit Select
                   End If
@@ -235,7 +235,7 @@ Namespace BRAVATRO
                      Cursor.Current = Cursors.WaitCursor
                      ' The first radio button chooses columns and the other chooses rows.
                      If CType(ChoiceFrmObject.GetRadButton1(), RadioButton).Checked Then
-                        ChosenInsertColAction = New InsertColumnsUndoAction
+                        ChosenInsertColAction = New InsertColumnsUndoAction(CellArray.Column, CellArray.ColumnCount)
                         GetSpread().UndoManager.PerformUndoAction(ChosenInsertColAction)
                      Else
                         ChosenInsertRowAction = New InsertRowsUndoAction
@@ -266,7 +266,7 @@ Namespace BRAVATRO
                   End If
                   If (CellArray.Row = -1 And Not CellArray.Column = -1) Then
                      'column(s) are selected, delete them
-                     DeleteColAction = New DeleteColumnsUndoAction
+                     DeleteColAction = New DeleteColumnsUndoAction(CellArray.Column, CellArray.ColumnCount)
                      GetSpread().UndoManager.PerformUndoAction(DeleteColAction)
                      Exit Select
                   End If
@@ -280,7 +280,7 @@ Namespace BRAVATRO
                   If DeleteChoiceFrm.ShowDialog() = Windows.Forms.DialogResult.OK Then
                      Cursor.Current = Cursors.WaitCursor
                      If CType(DeleteChoiceFrm.GetRadButton1(), RadioButton).Checked Then
-                        ChosenDeleteColAction = New DeleteColumnsUndoAction
+                        ChosenDeleteColAction = New DeleteColumnsUndoAction(CellArray.Column, CellArray.ColumnCount)
                         GetSpread().UndoManager.PerformUndoAction(ChosenDeleteColAction)
                      Else
                         ChosenDeleteRowAction = New DeleteRowsUndoAction
@@ -422,7 +422,7 @@ Namespace BRAVATRO
                      ' and no message. Text, DateTime and Numeric variables, and variables with no
                      ' transform, each build their own error text.
                      If TransformNumber > 0 Then
-                        Select Case TransformTable.Variables(TransformNumber).Format
+                        Select Case TransformTable.Items(TransformNumber).Format
                            Case ImportSettings.ValueFormat.Formula
                               ExportHelpers.ReadVarInfoField(ImportSettings.VariableField.Header2, SelectedVariables(1), VarInfo)
                               If Len(VarInfo.Transform) > 0 Then
@@ -472,12 +472,12 @@ Namespace BRAVATRO
                   ' go to IsDependent and all others to IsIndependent, each entry holding the
                   ' variable's Tag.
                   For i = 1 To TransformTable.Count
-                     If TransformTable.Variables(i).Format = ImportSettings.ValueFormat.Formula Then
+                     If TransformTable.Items(i).Format = ImportSettings.ValueFormat.Formula Then
                         NumberDependent = NumberDependent + 1
-                        IsDependent(NumberDependent) = TransformTable.Variables(i).Tag
+                        IsDependent(NumberDependent) = TransformTable.Items(i).VarCount
                      Else
                         NumberIndependent = NumberIndependent + 1
-                        IsIndependent(NumberIndependent) = TransformTable.Variables(i).Tag
+                        IsIndependent(NumberIndependent) = TransformTable.Items(i).VarCount
                      End If
                   Next i
 

@@ -125,10 +125,10 @@ Partial Public NotInheritable Class GridForm
             Case GroupBox_DataTransformations.Name
                 ' Transform slots are 1-based. Only the first Equation or IfThenEquation transform
                 ' is opened. With none, or with a count of zero, nothing opens.
-                For index = 1 To TransformTable.TransformCount
-                    Select Case TransformTable.Transforms(index).TransformType
+                For index = 1 To TransformTable.Count
+                    Select Case TransformTable.Items(index).Format
                         Case ImportSettings.ValueFormat.Equation, ImportSettings.ValueFormat.IfThenEquation
-                            EditTransform(TransformTable.Transforms(index).ColumnIndex, 0)
+                            EditTransform(TransformTable.Items(index).VarCount, 0)
                             Exit For
                     End Select
                 Next

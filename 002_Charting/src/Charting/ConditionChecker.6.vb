@@ -96,10 +96,10 @@ Partial Friend Module ConditionChecker
                         ' validated too.
                         If er And Not DummyError Then
                             For i = Col0 To Col1
-                                For j = 1 To AppContext.ChartFormFactory.ActiveForm().TransformTable.TransformCount
+                                For j = 1 To AppContext.ChartFormFactory.ActiveForm().TransformTable.Count
                                     For k = 1 To AppContext.ChartFormFactory.ActiveForm().TransformTable.Transforms(j).SourceCount
                                         If i = AppContext.ChartFormFactory.ActiveForm().TransformTable.Transforms(j).SourceColumns(k) Then
-                                            DummyError = ValidStatements(AppContext.ChartFormFactory.ActiveForm().TransformTable.Transforms(j).TargetColumn, AppContext.ChartFormFactory.ActiveForm().TransformTable.Transforms(j).TargetColumn)
+                                            DummyError = ValidStatements(AppContext.ChartFormFactory.ActiveForm().TransformTable.Items(j).VarCount, AppContext.ChartFormFactory.ActiveForm().TransformTable.Items(j).VarCount)
                                             If DummyError Then Exit For
                                         End If
                                     Next
@@ -139,9 +139,9 @@ Partial Friend Module ConditionChecker
         Next
         With AppContext.ChartFormFactory.ActiveForm()
             If .TransformTable.IsActive Then
-                For j = 1 To .TransformTable.TransformCount
-                    If .TransformTable.Transforms(j).Format = ImportSettings.ValueFormat.Calculated Then
-                        AppContext.ChartFormFactory.ActiveForm().DataSheet().ColumnHeader.Cells(0, .TransformTable.Transforms(j).TargetColumn - 1).Renderer = AppContext.ChartFormFactory.ActiveForm().ECHR_Trans
+                For j = 1 To .TransformTable.Count
+                    If .TransformTable.Items(j).Format = ImportSettings.ValueFormat.Calculated Then
+                        AppContext.ChartFormFactory.ActiveForm().DataSheet().ColumnHeader.Cells(0, .TransformTable.Items(j).VarCount - 1).Renderer = AppContext.ChartFormFactory.ActiveForm().ECHR_Trans
                     End If
                 Next
             End If

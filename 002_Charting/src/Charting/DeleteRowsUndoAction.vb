@@ -5,7 +5,7 @@ Namespace Charting
 ''' <summary>
 ''' DeleteRow UndoAction
 ''' </summary>
-Friend NotInheritable Class DeleteRowsUndoAction
+Partial Friend NotInheritable Class DeleteRowsUndoAction
     Inherits UndoAction
 #Region "Private Variables"
     'Private Variables

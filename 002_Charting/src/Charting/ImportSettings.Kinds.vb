@@ -51,6 +51,13 @@ Partial Module ImportSettings
         Invalid
         Circular
         Calculated = Valid
+        Formula = Valid
+        ' The other formats a variable's row is tested for.
+        Equation
+        IfThenEquation
+        Text
+        DateTime
+        Numeric
     End Enum
 
     ''' <summary>

@@ -5,7 +5,7 @@ Namespace Charting
 ''' <summary>
 ''' InsertRow UndoAction
 ''' </summary>
-Friend NotInheritable Class InsertRowsUndoAction
+Partial Friend NotInheritable Class InsertRowsUndoAction
     Inherits UndoAction
 #Region "Private Variables"
     'Private Variables

@@ -152,17 +152,17 @@ Friend NotInheritable Class ReplaceUndoAction
             With AppContext.ChartFormFactory.ActiveForm()
                 If .TransformTable.NumColumns > 0 Then
                     For row = 1 To .TransformTable.NumColumns
-                        If .TransformTable.Columns(row).Format <> ImportSettings.ValueFormat.Formula Then
+                        If .TransformTable.Items(row).Format <> ImportSettings.ValueFormat.Formula Then
                             For col = 1 To .TransformTable.Columns(row).NumValues
                                 ' mvarColText must convert with CDbl, or this comparison throws.
                                 If .TransformTable.Columns(row).Values(col) = CDbl(mvarColText) Then
                                     ' The header text in sheet row 7 of the transformation column
                                     ' is rewritten with the new name and stored through
                                     ' ApplyCellChange.
-                                    text = CStr(ExportHelpers.GetCellValue(AppContext.ChartFormFactory.ActiveForm().DataSheet, 7, .TransformTable.Columns(row).ColumnNumber))
+                                    text = CStr(ExportHelpers.GetCellValue(AppContext.ChartFormFactory.ActiveForm().DataSheet, 7, .TransformTable.Items(row).VarCount))
                                     Dim replaced As Boolean = ConditionChecker.ReplaceWholeWordReference(mvarOldVarName, mvarNewVarName, text)
-                                    ExportHelpers.ApplyCellChange(text, ImportSettings.VariableField.Header2, .TransformTable.Columns(row).ColumnNumber)
-                                    AppContext.ChartFormFactory.ActiveForm().DataSheet.Models.Selection.AddSelection(6, .TransformTable.Columns(row).ColumnNumber - 1, 1, 1)
+                                    ExportHelpers.ApplyCellChange(text, ImportSettings.VariableField.Header2, .TransformTable.Items(row).VarCount)
+                                    AppContext.ChartFormFactory.ActiveForm().DataSheet.Models.Selection.AddSelection(6, .TransformTable.Items(row).VarCount - 1, 1, 1)
                                     ' Only the first matching value in a column triggers the
                                     ' header rewrite.
                                     Exit For

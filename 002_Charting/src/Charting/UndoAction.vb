@@ -139,7 +139,7 @@ Namespace Charting
 
     End Class '*** end SelectionFormatUndoAction
 
-    Friend NotInheritable Class InsertColumnsUndoAction
+    Partial Friend NotInheritable Class InsertColumnsUndoAction
         Inherits UndoAction
 
         Dim m_bSaveStyle As Boolean = False
@@ -156,7 +156,7 @@ Namespace Charting
 
         Protected Overrides Function SaveUndoState() As Boolean
 
-            If m_bSaveStyle Then
+            If Not m_bSaveStyle Then
 
                 m_activeCell = AppContext.ChartFormFactory.ActiveForm.DataSheet.ActiveCell
                 m_sheetView = AppContext.ChartFormFactory.ActiveForm.DataSheet
@@ -189,7 +189,7 @@ Namespace Charting
 
     End Class 'end InsertColumnsUndoAction
 
-    Friend NotInheritable Class DeleteColumnsUndoAction
+    Partial Friend NotInheritable Class DeleteColumnsUndoAction
         Inherits UndoAction
 
         Dim m_bSaveStyle As Boolean = False
