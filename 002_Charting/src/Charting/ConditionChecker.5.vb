@@ -311,7 +311,7 @@ Partial Module ConditionChecker
 			End With
 		Catch ex As Exception
 			AppContext.ChartFormFactory.ActiveForm().FpSpread1().ResumeLayout()
-			LineParser.ReportError()
+			LineParser.ReportProgramError()
 		End Try
 		SetEditMode(False, False)
 LabelH:

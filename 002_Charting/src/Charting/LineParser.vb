@@ -3,7 +3,7 @@ Namespace Charting
 ''' Splitting of settings strings, header lines, pasted text and data lines. Every split fills its
 ''' array from index 1 and returns the number of parts; slot 0 keeps what the caller put there.
 ''' </summary>
-Public Module LineParser
+Partial Public Module LineParser
 
     ''' <summary>
     ''' Splits text at each separator. Empty fields count, so a trailing separator gives an empty
