@@ -208,7 +208,7 @@ Friend NotInheritable Class PasteUndoAction : Inherits UndoAction
         End If
 
 
-        SourceRange = SpreadHelpers.GetSelectionCellRange(sel_SheetView, 0)
+        SourceRange = SpreadHelpers.GetSelectionRange(sel_SheetView, 0)
 
         Call SpreadHelpers.NormalizeCellRange(sel_SheetView, SourceRange, False)
         If My.Computer.Clipboard.ContainsText Then

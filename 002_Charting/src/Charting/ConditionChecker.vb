@@ -201,7 +201,7 @@ ErrLbL:
                     If .Context.Filter.Conditions(cond).ConditionType = ImportSettings.ConditionKind.None2 Then
                         condVars(cond) = 0 ' No Var 
                     Else
-                        condVars(cond) = GetVarNumber(.Context.Filter.Conditions(cond).VarName)
+                        condVars(cond) = ExportHelpers.FindVariableIndex(.Context.Filter.Conditions(cond).VarName)
                     End If
 
                     .Context.Filter.Conditions(cond).HasError = False

@@ -23,7 +23,7 @@ Partial Friend NotInheritable Class DeleteRowsUndoAction
     Protected Overrides Function SaveUndoState() As Boolean
         If Not bUndo Then
             iDepth = ExportHelpers.GetDepth()
-            rngCurrentSelection = SpreadHelpers.GetSelectedRange(AppContext.ActiveForm.ActiveForm().DataSheet, 0)
+            rngCurrentSelection = SpreadHelpers.GetSelectionRange(AppContext.ActiveForm.ActiveForm().DataSheet, 0)
             SpreadHelpers.NormalizeCellRange(AppContext.ActiveForm.ActiveForm().DataSheet, rngCurrentSelection, False)
             cUndoCell = AppContext.ActiveForm.ActiveForm().DataSheet.ActiveCell
             ' The range covers whole rows: the selected rows, from column 0 across

@@ -24,7 +24,7 @@ Partial Friend NotInheritable Class InsertRowsUndoAction
         If Not bUndo Then
             iDepth = ExportHelpers.GetDepth()
             cUndoCell = AppContext.ActiveForm.ActiveForm().DataSheet.ActiveCell
-            rngCurrentSelection = SpreadHelpers.GetSelectedRange(AppContext.ActiveForm.ActiveForm().DataSheet, 0)
+            rngCurrentSelection = SpreadHelpers.GetSelectionRange(AppContext.ActiveForm.ActiveForm().DataSheet, 0)
             SpreadHelpers.NormalizeCellRange(AppContext.ActiveForm.ActiveForm().DataSheet, rngCurrentSelection, False)
             ' A missing selection returns False, leaving no row range for Undo to delete.
             If (rngCurrentSelection Is Nothing) Then

@@ -6,7 +6,7 @@ Namespace Charting
     ''' Small numeric helpers: minimum and maximum, swapping, range tracking, reading numbers from
     ''' cells and settings, and a few elementary functions. -1.7E+308 is the missing-value marker.
     ''' </summary>
-    Module MathHelper
+    Partial Module MathHelper
 
         Private Const Missing As Double = -1.7E+308
 
