@@ -424,13 +424,13 @@ Partial Friend Module ChartHelpers
                     Value = CDbl(Plot.ExtraSymbols.Ref(j).LocationX)
                     ' The location goes through the axis scale (for example, log) before it is
                     ' converted to a pixel. Axis 2 carries x and axis 0 carries y.
-                    x = AxisRangeCalculator.Scaled(Value, Plot.Axis(2).Scale, Plot.Axis(2).LogBaseId)
+                    x = AxisRangeCalculator.TransformValue(Value, Plot.Axis(2).Scale, Plot.Axis(2).LogBaseId)
                     'Y Location
                     Value = CDbl(Plot.ExtraSymbols.Ref(j).LocationY)
-                    y = AxisRangeCalculator.Scaled(Value, Plot.Axis(0).Scale, Plot.Axis(0).LogBaseId)
+                    y = AxisRangeCalculator.TransformValue(Value, Plot.Axis(0).Scale, Plot.Axis(0).LogBaseId)
                     Dim lx, ly As Integer
-                    lx = CInt(AxisGeometry.CalcPixel(x, x, Plot.Axis(2).Intercept, Plot.Axis(2).Slope))
-                    ly = CInt(AxisGeometry.CalcPixel(y, y, Plot.Axis(0).Intercept, Plot.Axis(0).Slope))
+                    lx = CInt(AxisGeometry.ToPixel(x, x, Plot.Axis(2).Intercept, Plot.Axis(2).Slope))
+                    ly = CInt(AxisGeometry.ToPixel(y, y, Plot.Axis(0).Intercept, Plot.Axis(0).Slope))
                     ' Symbols whose pixel position falls outside the axis bounds are skipped. The
                     ' edges count as inside.
                     If (xMin <= lx And lx <= xMax) Then

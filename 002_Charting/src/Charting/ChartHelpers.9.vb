@@ -25,10 +25,10 @@ Partial Module ChartHelpers
                     yb = MathHelper.MaxValue(D.Meta.AxisLoc(3), D.Meta.AxisLoc(2))
                     ' The horizontal position is scaled by Axis(2) and the vertical one by
                     ' Axis(0). Swapping the indices would place the symbols on the wrong axes.
-                    ax0 = AxisRangeCalculator.RealCoord(CDbl(D.ExtraSymbols.Ref(n).LocationX), D.Axis(2).Scale, D.Axis(2).LogBaseId)
-                    ay0 = AxisRangeCalculator.RealCoord(CDbl(D.ExtraSymbols.Ref(n).LocationY), D.Axis(0).Scale, D.Axis(0).LogBaseId)
-                    ax = CInt(AxisGeometry.RealPos(ax0, ax0, D.Axis(2).Intercept, D.Axis(2).Slope))
-                    ay = CInt(AxisGeometry.RealPos(ay0, ay0, D.Axis(0).Intercept, D.Axis(0).Slope))
+                    ax0 = AxisRangeCalculator.TransformValue(CDbl(D.ExtraSymbols.Ref(n).LocationX), D.Axis(2).Scale, D.Axis(2).LogBaseId)
+                    ay0 = AxisRangeCalculator.TransformValue(CDbl(D.ExtraSymbols.Ref(n).LocationY), D.Axis(0).Scale, D.Axis(0).LogBaseId)
+                    ax = CInt(AxisGeometry.ToPixel(ax0, ax0, D.Axis(2).Intercept, D.Axis(2).Slope))
+                    ay = CInt(AxisGeometry.ToPixel(ay0, ay0, D.Axis(0).Intercept, D.Axis(0).Slope))
                     ' A symbol whose pixel position falls outside the plot rectangle is skipped
                     ' entirely, not clipped.
                     If (xa <= ax And ax <= xb) AndAlso (ya <= ay And ay <= yb) Then
@@ -56,10 +56,10 @@ Partial Module ChartHelpers
                     ya = MathHelper.MinValue(D.Meta.AxisLoc(3), D.Meta.AxisLoc(2))
                     yb = MathHelper.MaxValue(D.Meta.AxisLoc(3), D.Meta.AxisLoc(2))
                     ' Same mapping as the bar/area plot: Axis(2) for X and Axis(0) for Y.
-                    ax0 = AxisRangeCalculator.RealCoord(CDbl(D.ExtraSymbols.Ref(n).LocationX), D.Axis(2).Scale, D.Axis(2).LogBaseId)
-                    ay0 = AxisRangeCalculator.RealCoord(CDbl(D.ExtraSymbols.Ref(n).LocationY), D.Axis(0).Scale, D.Axis(0).LogBaseId)
-                    ax = CInt(AxisGeometry.RealPos(ax0, ax0, D.Axis(2).Intercept, D.Axis(2).Slope))
-                    ay = CInt(AxisGeometry.RealPos(ay0, ay0, D.Axis(0).Intercept, D.Axis(0).Slope))
+                    ax0 = AxisRangeCalculator.TransformValue(CDbl(D.ExtraSymbols.Ref(n).LocationX), D.Axis(2).Scale, D.Axis(2).LogBaseId)
+                    ay0 = AxisRangeCalculator.TransformValue(CDbl(D.ExtraSymbols.Ref(n).LocationY), D.Axis(0).Scale, D.Axis(0).LogBaseId)
+                    ax = CInt(AxisGeometry.ToPixel(ax0, ax0, D.Axis(2).Intercept, D.Axis(2).Slope))
+                    ay = CInt(AxisGeometry.ToPixel(ay0, ay0, D.Axis(0).Intercept, D.Axis(0).Slope))
                     ' Symbols outside the plot rectangle are skipped.
                     If (xa <= ax And ax <= xb) AndAlso (ya <= ay And ay <= yb) Then
                         LineRenderer.DrawSymbol(D.ExtraSymbols.Group(n), ax, ay, g)
@@ -298,7 +298,7 @@ Partial Module ChartHelpers
                 Exit Sub
         End Select
 
-        pt = Tolerances.SymbolTable.D
+        pt = ReportSettings.SymbolTable.D
 
         ' FontShift applies only to table row 6 (NumColors 1, NumColumns 10). Every other row uses
         ' the codes as stored.
@@ -318,7 +318,7 @@ Partial Module ChartHelpers
             ' Codes are kept within 0 to 98303 after the shift.
             If G.Shape.Value > 98303 Then G.Shape.Value = 98303
             If G.Shape.Value < 0 Then G.Shape.Value = 0
-            G.Fill = CType(Tolerances.ButtonLayoutCounts.Fills(22).Clone, ChartStructures.FillStructure)
+            G.Fill = CType(Tolerances.ButtonLayoutCounts.Row1(22).Clone, ChartStructures.FillStructure)
 
             G.BorderColor = Color.Black
             AxisRangeCalculator.AddSymbolToButton(2, G, V(i).Image)
@@ -564,7 +564,7 @@ Partial Module ChartHelpers
 
 
         ' color button with default (top right) color
-        Dim F As ChartStructures.FillStructure = CType(Tolerances.ButtonLayoutCounts.Fills(1).Clone, ChartStructures.FillStructure)
+        Dim F As ChartStructures.FillStructure = CType(Tolerances.ButtonLayoutCounts.Row1(1).Clone, ChartStructures.FillStructure)
         Dim A As Bitmap, D0 As Integer, D1 As Integer
         Dim BB As Brush, G As Graphics
 
@@ -635,7 +635,7 @@ Partial Module ChartHelpers
     ''' </summary>
     Public Sub RenderColorSwatchFromColor(ByVal i As Integer, ByRef V As Button, ByRef RetColor As Color)
         ' color button with default (top right) color
-        Dim F As ChartStructures.FillStructure = CType(Tolerances.ButtonLayoutCounts.Fills(1).Clone, ChartStructures.FillStructure)
+        Dim F As ChartStructures.FillStructure = CType(Tolerances.ButtonLayoutCounts.Row1(1).Clone, ChartStructures.FillStructure)
         Dim A As Bitmap, D0 As Integer, D1 As Integer
         Dim BB As Brush, G As Graphics
 

@@ -56,10 +56,28 @@ namespace Extreme.Statistics.Distributions
             return InverseDistributionFunction(random.NextDouble());
         }
 
+        /// <summary>Gets whether the density is symmetrical about the mean.</summary>
+        public virtual bool IsSymmetrical
+        {
+            get { return false; }
+        }
+
         /// <summary>Gets the range outside which the probability density is zero.</summary>
         public virtual Interval Support
         {
             get { return new Interval(Double.NegativeInfinity, Double.PositiveInfinity); }
+        }
+
+        /// <summary>
+        /// Returns a histogram with the given bounds whose bins hold the counts expected in a
+        /// sample of <paramref name="totalCount"/> values from the distribution.
+        /// </summary>
+        public Histogram GetExpectedHistogram(double[] bounds, double totalCount)
+        {
+            Histogram histogram = new Histogram(bounds);
+            foreach (HistogramBin bin in histogram.Bins)
+                bin.Value = totalCount * (DistributionFunction(bin.UpperBound) - DistributionFunction(bin.LowerBound));
+            return histogram;
         }
 
         /// <summary>
