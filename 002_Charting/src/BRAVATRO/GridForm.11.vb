@@ -145,7 +145,7 @@ Namespace BRAVATRO
                     ConditionChecker.AddCondition(Context.Filter, ImportSettings.ConditionKind.None2, "")
                 End If
             End If
-            AppContext.ChartFormFactory.FilterOpt.ShowFilterGrid(Context.Filter, VarToStart)
+            AppContext.ChartFormFactory.FilterOpt.EditFilter(Context.Filter, VarToStart)
         End Sub
 
         Public Sub FilterSubs(ByVal SubNo As Integer)

@@ -298,7 +298,7 @@ Partial Public NotInheritable Class GridForm
             Case 18
                 ExportHelpers.DoPrintSetupStuff()
             Case 19
-                AppContext.ChartFormFactory.GetWorkbook().EditDatabaseDescription()
+                AppContext.ChartFormFactory.GetDataNoteMeta().EditDatabaseDescription()
             Case 20
                 System.Windows.Forms.Application.DoEvents()
 

@@ -415,7 +415,7 @@ Namespace BRAVATRO
                               Me)
 
                   If Answer = Windows.Forms.DialogResult.OK Then
-                     TransformNumber = FormulaHelpers.TransType(SelectedVariables(1))
+                     TransformNumber = FormulaHelpers.FindRowIndex(SelectedVariables(1))
                      ColumnName = ""
                      ' A formula variable with a non-empty transform is recalculated as an
                      ' undoable action. A formula variable with an empty transform gets no action
@@ -498,7 +498,7 @@ Namespace BRAVATRO
                         ReDim Preserve IsIndependent(NumberIndependent)
                         ' After sorting, the first entry chooses which column receives focus in
                         ' the var info spread.
-                        RankUtilities.SortValues(NumberIndependent, IsIndependent)
+                        RankUtilities.SortArray(NumberIndependent, IsIndependent)
                         ' The Tag is a 1-based variable number, so one is subtracted to get the
                         ' 0-based spread column. For example, a Tag of 3 selects column 2.
                         ActiveColSpread = IsIndependent(1) - 1

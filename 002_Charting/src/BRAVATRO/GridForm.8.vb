@@ -44,7 +44,7 @@ Namespace BRAVATRO
                         GrdFrmLoadedFlag = False
                         ' Event indices are 0-based and the helpers take 1-based row and column,
                         ' hence the +1.
-                        Call ExportHelpers.SetCellValueSafe(DataSheet, e.Row + 1, e.Column + 1, ExportHelpers.SSFPGetCellCurrencyFmla(DataSheet, e.Row + 1, e.Column + 1))
+                        Call ExportHelpers.SetCellValueSafe(DataSheet, e.Row + 1, e.Column + 1, ExportHelpers.GetCellValue(DataSheet, e.Row + 1, e.Column + 1))
                         GrdFrmLoadedFlag = True
                     ElseIf (_editState = ImportSettings.FocusTarget.None) Then
                         _editState = ImportSettings.FocusTarget.PreviewSheet
@@ -226,7 +226,7 @@ Namespace BRAVATRO
                             ' The vertical sheet is the transpose, so the cell read at (Row, Col)
                             ' is written at (Col, Row). The flag is cleared so this class's change
                             ' handlers ignore the write.
-                            ExportHelpers.SetCellValueSafe(VarInfoSheetVertical, Col, Row, ExportHelpers.SSFPGetCellCurrencyFmla(VarInfoSheet, Row, Col))
+                            ExportHelpers.SetCellValueSafe(VarInfoSheetVertical, Col, Row, ExportHelpers.GetCellValue(VarInfoSheet, Row, Col))
                             GrdFrmLoadedFlag = True
                         Next
                     Next
@@ -238,7 +238,7 @@ Namespace BRAVATRO
             ElseIf PendingSync Then
                 ' Before the form is loaded, only the top-left cell of the change is mirrored, and
                 ' no per-row field handling runs.
-                ExportHelpers.SetCellValueSafe(VarInfoSheetVertical, e.Column + 1, e.Row + 1, ExportHelpers.SSFPGetCellCurrencyFmla(VarInfoSheet, e.Row + 1, e.Column + 1))
+                ExportHelpers.SetCellValueSafe(VarInfoSheetVertical, e.Column + 1, e.Row + 1, ExportHelpers.GetCellValue(VarInfoSheet, e.Row + 1, e.Column + 1))
             End If
         End Sub
 
@@ -254,7 +254,7 @@ Namespace BRAVATRO
                                 ' This is the reverse of the mirror in HandleCellChanged. The
                                 ' vertical cell at (row, col) goes to VarInfoSheet at (col, row),
                                 ' with the 0-based loop indices shifted to 1-based.
-                                ExportHelpers.SetCellValueSafe(VarInfoSheet, ColIndex + 1, RowIndex + 1, ExportHelpers.SSFPGetCellCurrencyFmla(VarInfoSheetVertical, RowIndex + 1, ColIndex + 1))
+                                ExportHelpers.SetCellValueSafe(VarInfoSheet, ColIndex + 1, RowIndex + 1, ExportHelpers.GetCellValue(VarInfoSheetVertical, RowIndex + 1, ColIndex + 1))
                             Next
                         Next
                     End If
