@@ -251,17 +251,17 @@ CheckUndoList:
                         SpotText = StringTable2.GetText(272378)
                     End Try
                     Try
-                        Dim NewCellEdit As CellEditUndoAction
+                        Dim NewCellEdit As CellEditUndoAction2
                         Dim CellItem As Object
                         If ActivePane = ImportSettings.EditTarget.Grid Then
                             ' GetCellValue is passed row and column plus one, while the undo
                             ' action takes them unchanged. For row 0, column 2, the value is read
                             ' at 1, 3.
                             CellItem = ExportHelpers.GetCellValue(DataSheet, _lastRow + 1, _columnIndex + 1)
-                            NewCellEdit = New CellEditUndoAction(DataSheet, _lastRow, _columnIndex, CellItem, _savedCellValue, SpotText)
+                            NewCellEdit = New CellEditUndoAction2(DataSheet, _lastRow, _columnIndex, CellItem, _savedCellValue, SpotText)
                         Else
                             CellItem = ExportHelpers.GetCellValue(ActiveSpread().ActiveSheet, ActiveSpread().ActiveSheet.ActiveRowIndex + 1, ActiveSpread().ActiveSheet.ActiveColumnIndex + 1)
-                            NewCellEdit = New CellEditUndoAction(ActiveSpread().ActiveSheet, ActiveSpread().ActiveSheet.ActiveRowIndex, ActiveSpread().ActiveSheet.ActiveColumnIndex, CellItem, _savedCellValue, SpotText)
+                            NewCellEdit = New CellEditUndoAction2(ActiveSpread().ActiveSheet, ActiveSpread().ActiveSheet.ActiveRowIndex, ActiveSpread().ActiveSheet.ActiveColumnIndex, CellItem, _savedCellValue, SpotText)
                         End If
                         FpSpread1.UndoManager.UndoList.Remove(UndoCommand)
                         UndoCommand = NewCellEdit

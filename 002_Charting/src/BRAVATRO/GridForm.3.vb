@@ -70,7 +70,7 @@ Partial Public NotInheritable Class GridForm
 
         ' Gives indices 0 to 16.
         ReDim MnuWindow(16)
-        Charting.Constants.Send_2_Win_Back(Me)
+        Charting.Constants.InitializeWindowMenu(Me)
 
         Menu_Window_Spreadsheet.Visible = False
         Menu_Window_Cascade.Visible = False

@@ -300,7 +300,7 @@ Partial Public NotInheritable Class GridForm
                 cBefore = Context_FormulaCombo.Text
             End If
 
-            Dim Ac As New CellEditUndoAction(InSpread.ActiveSheet, Sh.ActiveRowIndex, Sh.ActiveColumnIndex, cBefore, _previousEditText, ("Formula " & FormatHelpers.EllipsisEval(Context_FormulaCombo.Text, True)))
+            Dim Ac As New CellEditUndoAction2(InSpread.ActiveSheet, Sh.ActiveRowIndex, Sh.ActiveColumnIndex, cBefore, _previousEditText, ("Formula " & FormatHelpers.EllipsisEval(Context_FormulaCombo.Text, True)))
 
             ' The undo manager applies the edit. Variable-info edits then run the same follow-up
             ' handlers as a direct cell change.

@@ -2,7 +2,7 @@ Imports FarPoint.Win.Spread
 Imports FarPoint.Win.Spread.UndoRedo
 
 Namespace Charting
-    Friend NotInheritable Class CellEditUndoAction2
+    Partial Friend NotInheritable Class CellEditUndoAction2
         Inherits UndoAction
         ' Fields
         Private oldValue As Object
