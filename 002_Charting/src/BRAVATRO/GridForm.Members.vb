@@ -11,6 +11,13 @@ Partial Public NotInheritable Class GridForm
     ''' <summary>True while an undo or redo puts cells back, so the edit handlers leave them alone.</summary>
     Friend IsUndoing As Boolean
 
+    ''' <summary>True when the window's data came from a file (it is not untitled).</summary>
+    Friend ReadOnly Property HasDataFile As Boolean
+        Get
+            Return CurrentFile.Type <> ValueModule._FileList.Untitled
+        End Get
+    End Property
+
     ''' <summary>The window takes input again (True) or refuses it (False).</summary>
     Private Sub SetDialogActive(ByVal Active As Boolean)
         Me.Enabled = Active

@@ -114,8 +114,8 @@ Namespace Charting
 					showExtraNotice = False
 					' With no data file, both notice groups apply. A Standard or Compressed file
 					' gets only the first group.
-					If AppContext.ChartFormFactory.GetActiveForm().HasDataFile Then
-						Select Case AppContext.ChartFormFactory.GetActiveForm().DataFile.Type
+					If AppContext.ChartFormFactory.ActiveForm().HasDataFile Then
+						Select Case AppContext.ChartFormFactory.ActiveForm().CurrentFile.Type
 							Case ValueModule._FileList.Standard, ValueModule._FileList.Compressed
 								showNotices = True
 						End Select
@@ -177,7 +177,7 @@ Namespace Charting
 					End If
 					' Every later exit except the one below ends with ResumeLayout, either at the
 					' end or under Failed.
-					AppContext.ChartFormFactory.GetActiveForm().GetGrid().SuspendLayout()
+					AppContext.ChartFormFactory.ActiveForm().FpSpread1.SuspendLayout()
 					GroupCount = 0
 					For _searchIndex = 1 To ReportSettings.VariableCount
 						If ReportSettings.Variables(_searchIndex).Kind = 1 Or ReportSettings.Variables(_searchIndex).Kind = 3 Then
@@ -322,7 +322,7 @@ Namespace Charting
 						End If
 					Next
 				End If
-				AppContext.ChartFormFactory.GetActiveForm().GetGrid().ResumeLayout()
+				AppContext.ChartFormFactory.ActiveForm().FpSpread1.ResumeLayout()
 				ExportHelpers.ShowStatus("", False, True)
 			Catch ex As Exception
 				' Any exception is replaced by one generic message, and its details are not kept.
@@ -332,7 +332,7 @@ Namespace Charting
 			Exit Sub
 ' status becomes 1 even when showErrors is False, so callers must check it.
 Failed:
-			AppContext.ChartFormFactory.GetActiveForm().GetGrid().ResumeLayout()
+			AppContext.ChartFormFactory.ActiveForm().FpSpread1.ResumeLayout()
 			Cursor.Current = Cursors.Default
 			If showErrors Then
 				' The column label is cut to 20 characters before formatting.
@@ -345,8 +345,8 @@ Failed:
 				message &= StringTable2.GetText(522504)
 				message &= StringTable2.GetText(518242)
 				MessageBox.Show(message, StringTable2.GetText(263920), MessageBoxButtons.OK, MessageBoxIcon.Hand)
-				If Not AppContext.ChartFormFactory.GetActiveForm().VarInfoShowingFlag Then
-					AppContext.ChartFormFactory.GetActiveForm().ShowVariableInfo()
+				If Not AppContext.ChartFormFactory.ActiveForm().VarInfoShowingFlag Then
+					AppContext.ChartFormFactory.ActiveForm().ShowVarInfo()
 				End If
 			End If
 			status = 1

@@ -97,7 +97,7 @@ Namespace Charting
 
                 Else
 
-                    AppContext.ChartFormFactory.ActiveForm().CalcErrorForm().SuspendLayout()
+                    AppContext.ChartFormFactory.ActiveForm().FpSpread1.SuspendLayout()
 
                     ' The source column is appended after the parsed entries. This lets it take
                     ' part in the minimum below and get loaded for every row.
@@ -268,13 +268,13 @@ Namespace Charting
                         ' Progress is reported every 1000 rows so that updates do not slow the
                         ' loop.
                         If TableIndex Mod 1000 = 0 Then
-                            Call ExportHelpers.ShowProgress(StringTable2.GetText(523332) & SecondaryValues(1).VarNo & StringTable2.GetText(299420) & TableIndex, False, True)
+                            Call ExportHelpers.ShowStatus(StringTable2.GetText(523332) & SecondaryValues(1).VarNo & StringTable2.GetText(299420) & TableIndex, False, True)
                         End If
                     Next TableIndex
 
                     ' This pairs with the SuspendLayout call above. The row loop has no early exit
                     ' between them.
-                    AppContext.ChartFormFactory.ActiveForm().CalcErrorForm().ResumeLayout()
+                    AppContext.ChartFormFactory.ActiveForm().FpSpread1.ResumeLayout()
 
                 End If
             End If
