@@ -6,7 +6,7 @@ Namespace Charting
 ''' <summary>
 ''' ClipSelection UndoAction
 ''' </summary>
-Friend NotInheritable Class ClearSheetUndoAction
+Partial Friend NotInheritable Class ClearSheetUndoAction
     Inherits UndoAction
 #Region "Private Variables"
 

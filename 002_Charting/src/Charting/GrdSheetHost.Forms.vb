@@ -39,6 +39,14 @@ Partial Module AppContext
             Return _spreadStackForm
         End Function
 
+        Private _sortDialog As BRAVATRO.SortFrm
+
+        ''' <summary>The sort dialog; a new one after the last was disposed.</summary>
+        Public Function SortDialog() As BRAVATRO.SortFrm
+            If _sortDialog Is Nothing OrElse _sortDialog.IsDisposed Then _sortDialog = New BRAVATRO.SortFrm
+            Return _sortDialog
+        End Function
+
         Public Sub SetSpreadStackForm(ByVal Form As BRAVATRO.SpreadStackDataFrm)
             _spreadStackForm = Form
         End Sub
