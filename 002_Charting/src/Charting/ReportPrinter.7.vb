@@ -86,6 +86,15 @@ Partial Module ReportPrinter
         WriteStyledRow(values, styles, he)
         Exit Sub
     End Sub
+    ''' <summary>The procedures' forms of WriteSections: with a suffix and no subtitle, and with neither.</summary>
+    Public Sub WriteSections(ByRef pictureCount As Integer, ByRef title As String, ByRef suffix As String, ByRef sectionIndex As Integer, ByRef sectionType As Integer, ByRef rulerIndex As Integer, ByRef wmfNames() As String, ByRef sectionNumber As Integer, ByRef notes() As String, ByRef rulers() As PlotData.RulerType, ByRef sections() As PlotData.SectionListType, ByRef he As PlotData.HeType)
+        WriteSections(pictureCount, title, suffix, "", sectionIndex, sectionType, rulerIndex, wmfNames, sectionNumber, notes, rulers, sections, he)
+    End Sub
+
+    Public Sub WriteSections(ByRef pictureCount As Integer, ByRef title As String, ByRef sectionIndex As Integer, ByRef sectionType As Integer, ByRef rulerIndex As Integer, ByRef wmfNames() As String, ByRef sectionNumber As Integer, ByRef notes() As String, ByRef rulers() As PlotData.RulerType, ByRef sections() As PlotData.SectionListType, ByRef he As PlotData.HeType)
+        WriteSections(pictureCount, title, "", "", sectionIndex, sectionType, rulerIndex, wmfNames, sectionNumber, notes, rulers, sections, he)
+    End Sub
+
     Public Sub WriteSections(ByRef pictureCount As Integer, ByRef title As String, ByRef suffix As String, ByRef subtitle As String, ByRef sectionIndex As Integer, ByRef sectionType As Integer, ByRef rulerIndex As Integer, ByRef wmfNames() As String, ByRef sectionNumber As Integer, ByRef notes() As String, ByRef rulers() As PlotData.RulerType, ByRef sections() As PlotData.SectionListType, ByRef he As PlotData.HeType)
         Dim columnIndex As Integer
         Dim pictureIndex As Integer
