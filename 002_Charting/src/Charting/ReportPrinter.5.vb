@@ -156,6 +156,11 @@ Partial Module ReportPrinter
       info.FirstSectionTitle = 0
    End Sub
 
+   ''' <summary>A titled line with no note.</summary>
+   Sub WriteTitledLine(ByVal title As Object, ByVal width As Integer, ByRef info As PlotData.HeType)
+      WriteTitledLine(title, "", width, info)
+   End Sub
+
    ''' <summary>
    ''' Each of these overloads packs its value/format pairs into 1-based arrays, leaving index 0
    ''' empty, and hands them to WriteFormattedRow. The pair order gives the column order.

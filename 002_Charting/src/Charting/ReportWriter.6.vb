@@ -45,20 +45,20 @@ Partial Friend NotInheritable Class ReportWriter
         End If
         Select Case DistanceMethod
             Case 0
-                ReportPrinter.WriteRecord("", CellAlign.Left, StringTable2.GetText(1181322), CellAlign.Left, Caption, CellAlign.Left, "", CellAlign.Left, "", CellAlign.Left, "", CellAlign.Left, "", CellAlign.Left, Sheet)
+                ReportPrinter.WriteRecord("", BRAVATRO.Enums._HorizontalAlign.Left, StringTable2.GetText(1181322), BRAVATRO.Enums._HorizontalAlign.Left, Caption, BRAVATRO.Enums._HorizontalAlign.Left, "", BRAVATRO.Enums._HorizontalAlign.Left, "", BRAVATRO.Enums._HorizontalAlign.Left, "", BRAVATRO.Enums._HorizontalAlign.Left, "", BRAVATRO.Enums._HorizontalAlign.Left, Sheet)
                 CellValues(2) = StringTable2.GetText(721419)
             Case 1
-                ReportPrinter.WriteRecord("", CellAlign.Left, StringTable2.GetText(1181341), CellAlign.Left, Caption, CellAlign.Left, "", CellAlign.Left, "", CellAlign.Left, "", CellAlign.Left, "", CellAlign.Left, Sheet)
+                ReportPrinter.WriteRecord("", BRAVATRO.Enums._HorizontalAlign.Left, StringTable2.GetText(1181341), BRAVATRO.Enums._HorizontalAlign.Left, Caption, BRAVATRO.Enums._HorizontalAlign.Left, "", BRAVATRO.Enums._HorizontalAlign.Left, "", BRAVATRO.Enums._HorizontalAlign.Left, "", BRAVATRO.Enums._HorizontalAlign.Left, "", BRAVATRO.Enums._HorizontalAlign.Left, Sheet)
                 CellValues(2) = StringTable2.GetText(721419)
             Case Else
                 If ShowGroup <> 0 Then
-                    ReportPrinter.WriteRecord("", CellAlign.Left, StringTable2.GetText(1181360), CellAlign.Left, Caption, CellAlign.Left, "", CellAlign.Left, "", CellAlign.Left, "", CellAlign.Left, "", CellAlign.Left, Sheet)
+                    ReportPrinter.WriteRecord("", BRAVATRO.Enums._HorizontalAlign.Left, StringTable2.GetText(1181360), BRAVATRO.Enums._HorizontalAlign.Left, Caption, BRAVATRO.Enums._HorizontalAlign.Left, "", BRAVATRO.Enums._HorizontalAlign.Left, "", BRAVATRO.Enums._HorizontalAlign.Left, "", BRAVATRO.Enums._HorizontalAlign.Left, "", BRAVATRO.Enums._HorizontalAlign.Left, Sheet)
                 Else
-                    ReportPrinter.WriteRecord("", CellAlign.Left, StringTable2.GetText(844003), CellAlign.Left, Caption, CellAlign.Left, "", CellAlign.Left, "", CellAlign.Left, "", CellAlign.Left, "", CellAlign.Left, Sheet)
+                    ReportPrinter.WriteRecord("", BRAVATRO.Enums._HorizontalAlign.Left, StringTable2.GetText(844003), BRAVATRO.Enums._HorizontalAlign.Left, Caption, BRAVATRO.Enums._HorizontalAlign.Left, "", BRAVATRO.Enums._HorizontalAlign.Left, "", BRAVATRO.Enums._HorizontalAlign.Left, "", BRAVATRO.Enums._HorizontalAlign.Left, "", BRAVATRO.Enums._HorizontalAlign.Left, Sheet)
                 End If
                 CellValues(2) = StringTable2.GetText(1181389)
         End Select
-        ReportPrinter.WriteRecord(CellValues(1), CellAlign.Left, CellValues(2), CellAlign.Left, CellValues(3), CellAlign.Left, CellValues(4), CellAlign.Left, CellValues(5), CellAlign.Left, CellValues(6), CellAlign.Left, CellValues(7), CellAlign.Left, Sheet)
+        ReportPrinter.WriteRecord(CellValues(1), BRAVATRO.Enums._HorizontalAlign.Left, CellValues(2), BRAVATRO.Enums._HorizontalAlign.Left, CellValues(3), BRAVATRO.Enums._HorizontalAlign.Left, CellValues(4), BRAVATRO.Enums._HorizontalAlign.Left, CellValues(5), BRAVATRO.Enums._HorizontalAlign.Left, CellValues(6), BRAVATRO.Enums._HorizontalAlign.Left, CellValues(7), BRAVATRO.Enums._HorizontalAlign.Left, Sheet)
         ReportPrinter.SetPosition(Sheet, 0, 0)
         CellValues = New Object(9) {}
         ' The second header row shows the subject and its own feature values. At the date column
@@ -86,7 +86,7 @@ Partial Friend NotInheritable Class ReportWriter
         Next
         ' This row fills only the label and the feature slots. The score and price cells are left
         ' blank.
-        ReportPrinter.WriteRecord(CellValues(1), CellAlign.Right, "", CellAlign.Right, "", CellAlign.Right, CellValues(4), CellAlign.Left, CellValues(5), CellAlign.Left, CellValues(6), CellAlign.Left, CellValues(7), CellAlign.Left, Sheet)
+        ReportPrinter.WriteRecord(CellValues(1), BRAVATRO.Enums._HorizontalAlign.Right, "", BRAVATRO.Enums._HorizontalAlign.Right, "", BRAVATRO.Enums._HorizontalAlign.Right, CellValues(4), BRAVATRO.Enums._HorizontalAlign.Left, CellValues(5), BRAVATRO.Enums._HorizontalAlign.Left, CellValues(6), BRAVATRO.Enums._HorizontalAlign.Left, CellValues(7), BRAVATRO.Enums._HorizontalAlign.Left, Sheet)
         Initialized = 1
     End Sub
 
@@ -118,7 +118,7 @@ Partial Friend NotInheritable Class ReportWriter
             WriteRows()
         Next
         If ShowGroup <> 0 AndAlso ShowDates <> 0 Then
-            ReportPrinter.WriteCell(StringTable2.GetText(1181244) & Label & StringTable2.GetText(823431), CellAlign.Left, Sheet)
+            ReportPrinter.WriteCell(StringTable2.GetText(1181244) & Label & StringTable2.GetText(823431), BRAVATRO.Enums._HorizontalAlign.Left, Sheet)
         End If
         If WriteDetails <> 0 Then
             Initialized = 0
@@ -140,7 +140,7 @@ Partial Friend NotInheritable Class ReportWriter
                     ItemIndex = GroupOrder(CurrentIndex)
                     CellValues(2) = Comparables(ItemIndex).Label(0)
                 End If
-                ReportPrinter.WriteCell(CellValues(1), CellAlign.Left, CellValues(2), CellAlign.Left, Sheet)
+                ReportPrinter.WriteCell(CellValues(1), BRAVATRO.Enums._HorizontalAlign.Left, CellValues(2), BRAVATRO.Enums._HorizontalAlign.Left, Sheet)
                 ' When the page overflows, the next pass writes the detail header again.
                 If ReportSettings.LayoutSettings.CurrentCount > ReportSettings.LayoutSettings.MaxCount Then
                     Initialized = 0
@@ -197,7 +197,7 @@ Partial Friend NotInheritable Class ReportWriter
                     End If
                 Next
             End With
-            ReportPrinter.WriteRecord(CellValues(1), CellAlign.Right, CellValues(2), CellAlign.Right, CellValues(3), CellAlign.Right, CellValues(4), CellAlign.Right, CellValues(5), CellAlign.Right, CellValues(6), CellAlign.Right, CellValues(7), CellAlign.Right, Sheet)
+            ReportPrinter.WriteRecord(CellValues(1), BRAVATRO.Enums._HorizontalAlign.Right, CellValues(2), BRAVATRO.Enums._HorizontalAlign.Right, CellValues(3), BRAVATRO.Enums._HorizontalAlign.Right, CellValues(4), BRAVATRO.Enums._HorizontalAlign.Right, CellValues(5), BRAVATRO.Enums._HorizontalAlign.Right, CellValues(6), BRAVATRO.Enums._HorizontalAlign.Right, CellValues(7), BRAVATRO.Enums._HorizontalAlign.Right, Sheet)
             If ReportSettings.LayoutSettings.CurrentCount > ReportSettings.LayoutSettings.MaxCount Then
                 Initialized = 0
             End If
@@ -206,7 +206,7 @@ Partial Friend NotInheritable Class ReportWriter
         ' also handles any other method value.
         If ShowGroup <> 0 AndAlso DistanceMethod = 2 Then
             ReportPrinter.Commit(Sheet)
-            ReportPrinter.WriteCell(StringTable2.GetText(1181433) & BaseValue & StringTable2.GetText(1181627) & BaseValue & StringTable2.GetText(172067), CellAlign.Left, Sheet)
+            ReportPrinter.WriteCell(StringTable2.GetText(1181433) & BaseValue & StringTable2.GetText(1181627) & BaseValue & StringTable2.GetText(172067), BRAVATRO.Enums._HorizontalAlign.Left, Sheet)
         End If
     End Sub
 
