@@ -857,8 +857,8 @@ Restart:
 
             ' The info column sheet and info row sheet hold the same data transposed: row 6 in one
             ' is column 6 in the other. Both get the same color.
-            AppContext.ChartFormFactory.ActiveForm().VarInfoColumnSheet().Cells(6, Selection.VarCount - 1).ForeColor = foreColor
-            AppContext.ChartFormFactory.ActiveForm().VarInfoRowSheet().Cells(Selection.VarCount - 1, 6).ForeColor = foreColor
+            AppContext.ChartFormFactory.ActiveForm().VarInfoSheet.Cells(6, Selection.VarCount - 1).ForeColor = foreColor
+            AppContext.ChartFormFactory.ActiveForm().VarInfoSheetVertical.Cells(Selection.VarCount - 1, 6).ForeColor = foreColor
             AppContext.ChartFormFactory.ActiveForm().DataSheet().ColumnHeader.Columns(Selection.VarCount - 1).ForeColor = headerColor
             ' backColor still Nothing (Color.Empty) means no background was chosen, so the column
             ' goes back to the sheet default.
@@ -936,7 +936,7 @@ Restart:
                     ExportHelpers.ReadVarInfoField(ImportSettings.VariableField.Header2, frm.TransformTable.Items(rowIndex).VarCount, info)
                     AppContext.ChartFormFactory.ActiveForm().DataSheet().ClearRange(0, frm.TransformTable.Items(rowIndex).VarCount - 1, ExportHelpers.GetLastDataRow(), 1, True)
                     parser.LoadVariables(frm.TransformTable.Items(rowIndex).VarCount, info.Transform, 0, 0, errorCount, False, False)
-                    AppContext.ChartFormFactory.ActiveForm().DataSpread().ResumeLayout()
+                    AppContext.ChartFormFactory.ActiveForm().FpSpread1().ResumeLayout()
                     MarkSelection(False, frm.TransformTable.Items(rowIndex), True)
                 End If
             End If
@@ -987,7 +987,7 @@ Restart:
                     undoAction = New MultiRangeTransformUndoAction(varNumbers, count)
                     ' The undo action goes just before the last undo entry. Insert at Count - 1
                     ' needs the list to hold at least one entry.
-                    AppContext.ChartFormFactory.ActiveForm().DataSpread().UndoManager.UndoList.Insert(AppContext.ChartFormFactory.ActiveForm().DataSpread().UndoManager.UndoList.Count - 1, undoAction)
+                    AppContext.ChartFormFactory.ActiveForm().FpSpread1().UndoManager.UndoList.Insert(AppContext.ChartFormFactory.ActiveForm().FpSpread1().UndoManager.UndoList.Count - 1, undoAction)
                 End If
             End If
             Return count > 0
@@ -1129,7 +1129,7 @@ Restart:
                         parser = New ExpressionParser()
                         ExportHelpers.ReadVarInfoField(ImportSettings.VariableField.Header2, frm.TransformTable.Items(j).VarCount, info)
                         parser.LoadVariables(frm.TransformTable.Items(j).VarCount, info.Transform, FirstRow, LastRow, errorCount, False, False)
-                        AppContext.ChartFormFactory.ActiveForm().DataSpread().ResumeLayout()
+                        AppContext.ChartFormFactory.ActiveForm().FpSpread1().ResumeLayout()
                         MarkSelection(False, frm.TransformTable.Items(j), True)
                     End If
                 Next m
@@ -1441,7 +1441,7 @@ Restart:
 
             Dim wasSelected As Boolean
             Dim g As Integer
-            Dim button As RENLEVO1.ButtonOrange = AppContext.ChartFormFactory.ActiveForm().RecalcButton()
+            Dim button As RENLEVO1.ButtonOrange = AppContext.ChartFormFactory.ActiveForm().Button_Data_RecalcAll
             wasSelected = button.IsSelected
             If Selected Then
                 button.IsSelected = True
@@ -1489,10 +1489,10 @@ Restart:
                 End If
             End If
             If frm.TransformTable.HasValid Then
-                AppContext.ChartFormFactory.ActiveForm().RecalcButton().Enabled = Not frm.TransformTable.ManualRecalc
+                AppContext.ChartFormFactory.ActiveForm().Button_Data_RecalcAll.Enabled = Not frm.TransformTable.ManualRecalc
                 AppContext.ChartFormFactory.ActiveForm().Menu_Data_Transformations_RecalcAll.Enabled = Not frm.TransformTable.ManualRecalc
             Else
-                AppContext.ChartFormFactory.ActiveForm().RecalcButton().Enabled = False
+                AppContext.ChartFormFactory.ActiveForm().Button_Data_RecalcAll.Enabled = False
                 AppContext.ChartFormFactory.ActiveForm().Menu_Data_Transformations_RecalcAll.Enabled = False
             End If
         End Sub
