@@ -37,6 +37,7 @@ Namespace Charting
         Private Kurtosis As Double
         Private TiesMethod As Integer
         Private CubeCounts(,,) As Integer
+        Private clsNotCorrected(,,) As Double
         Private ZoomLevel As Integer
         Private OriginX As Double
         Private OriginY As Double
