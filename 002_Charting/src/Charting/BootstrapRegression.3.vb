@@ -165,7 +165,7 @@ Partial Module BootstrapRegression
         Dim NMax As Integer
         Dim YTemp(,) As Double
 
-        BootstrapLimits.PassVars(OneRep)
+        BootstrapLimits.InitializeEqualVariance(OneRep)
         OneRep.Alpha = Alpha
 
         If ColNum1 < 4 Then Exit Sub

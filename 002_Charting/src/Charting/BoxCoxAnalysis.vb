@@ -49,7 +49,7 @@ Friend NotInheritable Class BoxCoxAnalysis
 
         ReDim Y1(NTot)
 
-        BootstrapLimits.ZeroN(Mean1)
+        BootstrapLimits.ResetMean(Mean1)
         Mean1.Mean = 0
         Mean1.N = 0
         BoxCox(0).Delta = BoxCoxDelta
@@ -114,7 +114,7 @@ Friend NotInheritable Class BoxCoxAnalysis
         DVar.InternalType = BRAVATRO.Enums._InternalType.Numeric
 
         ReDim Y1(NumTotalRows)
-        BootstrapLimits.ZeroN(Mean1)
+        BootstrapLimits.ResetMean(Mean1)
         Mean1.Mean = 0
         Mean1.N = 0
         BoxCox(0).Delta = BoxCoxDelta

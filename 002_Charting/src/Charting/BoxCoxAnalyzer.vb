@@ -154,7 +154,7 @@ Namespace Charting
 
             ReDim FreqByGroup(MemoryNeeded)
 
-            BootstrapLimits.ResetMeanType(MeanN_all)
+            BootstrapLimits.ResetMean(MeanN_all)
             MeanN_all.Mean = 0.0#
             MeanN_all.N = 0
 
@@ -288,7 +288,7 @@ Step_160:
 
             CountMaxX = 20
 
-            BootstrapLimits.ResetMeanType(MeanN_all)
+            BootstrapLimits.ResetMean(MeanN_all)
             MeanN_all.Mean = 0.0#
             MeanN_all.N = 0
 
@@ -1041,7 +1041,7 @@ Step_160:
 
             MatrixPrinter.SortRowsAscending(YTrans.NumGroups, Cell, LambdaX)
 
-            BootstrapLimits.InitializeLevene(YTrans.Levene)
+            BootstrapLimits.InitializeEqualVariance(YTrans.Levene)
 
             ' The equal-variance test runs only when at least one group holds a value; its alpha
             ' is fixed at 0.05 here.

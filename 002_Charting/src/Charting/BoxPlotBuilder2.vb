@@ -206,8 +206,8 @@ Partial Friend NotInheritable Class BoxPlotBuilder2
 
         ' The loop's counts and sums build on the N and Mean these leave, so these calls must come
         ' before the loop.
-        BootstrapLimits.InitMean(_groupOneStats)
-        BootstrapLimits.InitMean(_groupTwoStats)
+        BootstrapLimits.ResetMean(_groupOneStats)
+        BootstrapLimits.ResetMean(_groupTwoStats)
         BootstrapLimits.InitTwoMeans(_tTestResult)
 
         For _currentRow = _startIndex To _endIndex
@@ -276,8 +276,8 @@ Partial Friend NotInheritable Class BoxPlotBuilder2
         ReDim _groupOneLabels(_sampleCount)
         ReDim _groupTwoLabels(_sampleCount)
 
-        BootstrapLimits.InitMean(_groupOneStats)
-        BootstrapLimits.InitMean(_groupTwoStats)
+        BootstrapLimits.ResetMean(_groupOneStats)
+        BootstrapLimits.ResetMean(_groupTwoStats)
         BootstrapLimits.InitTwoMeans(_tTestResult)
 
         _prefixOne = StorageHelper.GetVariableDisplayName(_factorsAll(_factorIndexOne), _rowIndex, 0)
