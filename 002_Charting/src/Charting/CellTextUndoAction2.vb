@@ -60,7 +60,7 @@ Friend NotInheritable Class CellTextUndoAction2
         ' SkipRangeRefresh set.
         AppContext.ChartFormFactory.ActiveForm.SkipRangeRefresh = False
 
-        Call AppContext.ChartFormFactory.ActiveForm.SpreadControl.Focus()
+        Call AppContext.ChartFormFactory.ActiveForm.FpSpread1.Focus()
 
         Return True
     End Function
@@ -123,13 +123,13 @@ Friend NotInheritable Class CellTextUndoAction2
 
             ' The text is written back before the recheck, so TryCommitRow sees the restored
             ' values.
-            SheetExportHelpers.RestoreRangeFromText(AppContext.ChartFormFactory.ActiveForm.PreviewSheetView, mRange, mSavedText, False)
+            SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm.PreviewSheetView, mRange, mSavedText, False)
 
             Dim lRetVal As Boolean = ConditionChecker.TryCommitRow(range.Row + 1, range.Row + range.RowCount, range.Column + 1, range.Column + range.ColumnCount, False, True)
 
             AppContext.ChartFormFactory.ActiveForm.SkipRangeRefresh = False
 
-            Call AppContext.ChartFormFactory.ActiveForm.SpreadControl.Focus()
+            Call AppContext.ChartFormFactory.ActiveForm.FpSpread1.Focus()
 
             Return True
         End If
