@@ -279,7 +279,7 @@ Public NotInheritable Class OutlierTests
                     If currentGroups > 0 Then
                         ' FindGroup returning 0 is treated as a value not seen yet. The comparison
                         ' uses the group variable's DataType.
-                        groupNo = RankStatistics.FindGroup(pairValues(2), currentGroups, 1, cellValues(2).DataType, specialValues)
+                        groupNo = RankStatistics.FindValueIndex(pairValues(2), currentGroups, 1, cellValues(2).DataType, specialValues)
                         If groupNo = 0 Then
                             '             this new value is not a member of the group
                             '             therefore insert it as another element of the

@@ -209,8 +209,8 @@ Public NotInheritable Class ShortestRouteCode
                 Call Charting.ExportHelpers.ApplyRowValues(J, NumCols, AllFullyQualifiedType, AllMembers, ErrorFound)
 
                 If ErrorFound = 0 Then
-                    FromNode = Charting.RankStatistics.FindLevel(AllMembers(TopFac(1).Var.VarNo), Repeats(1), 1, TopFac(1).Var.DataType, RankList)
-                    ToNode = Charting.RankStatistics.FindLevel(AllMembers(TopFac(2).Var.VarNo), Repeats(2), 2, TopFac(2).Var.DataType, RankList)
+                    FromNode = Charting.RankStatistics.FindValueIndex(AllMembers(TopFac(1).Var.VarNo), Repeats(1), 1, TopFac(1).Var.DataType, RankList)
+                    ToNode = Charting.RankStatistics.FindValueIndex(AllMembers(TopFac(2).Var.VarNo), Repeats(2), 2, TopFac(2).Var.DataType, RankList)
 
                     'Check whether element already exists
                     Exist = False

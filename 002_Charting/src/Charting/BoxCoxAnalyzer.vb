@@ -348,7 +348,7 @@ Step_160:
                             If (validRowsCount > 0) Then
 
                                 'look for the category among those already found
-                                groupIndex = RankStatistics.CheckArMat(rawValues(1), validRowsCount, 1, valueRecords(1).DataType, deltaValue)
+                                groupIndex = RankStatistics.FindValueIndex(rawValues(1), validRowsCount, 1, valueRecords(1).DataType, deltaValue)
 
                                 ' A result of 0 means the category has not been seen yet.
                                 If (groupIndex = 0) Then

@@ -203,7 +203,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
                 ExportHelpers.ApplyRowValues(_caseIndex, Me._designSize, Me._valueItems, Me._rawValues, Me._offsetIndex)
 
                 For _index = 1 To InputSize
-                    _activeFlags(_index) = RankStatistics.GetCategory(_rawValues(_factors(_index).Var.VarNo), _levels(_index), _index, _factors(_index).Var.DataType, _cellValues2)
+                    _activeFlags(_index) = RankStatistics.FindValueIndex(_rawValues(_factors(_index).Var.VarNo), _levels(_index), _index, _factors(_index).Var.DataType, _cellValues2)
                 Next _index
 
                 'Get the cell number in the table

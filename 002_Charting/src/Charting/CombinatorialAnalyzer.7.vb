@@ -69,7 +69,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
                 Next _rowIndex2
 
                 For _rowIndex = 1 To _comboCount2
-                    RankStatistics.CellIndex(InputSize, _activeFlags, _interactionWeights, _groupIndex)
+                    RankStatistics.GetCellIndex(InputSize, _activeFlags, _interactionWeights, _groupIndex)
                     ' This value already has lower-order effects removed, because of the ascending
                     ' loop order.
                     _average = _means(_groupIndex)
@@ -100,7 +100,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
                             Next _rowIndex2
 
                             For _cycleCount = 1 To _altComboCount
-                                RankStatistics.CellIndex(InputSize, _columnSizes, _interactionWeights, _levelStep)
+                                RankStatistics.GetCellIndex(InputSize, _columnSizes, _interactionWeights, _levelStep)
                                 _matchCount = 0
 
                                 For _rowIndex2 = 1 To InputSize
@@ -165,7 +165,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
 
                 For _rowIndex = 1 To _comboCount2
 
-                    RankStatistics.CellIndex(InputSize, _activeFlags, _interactionWeights, _groupIndex)
+                    RankStatistics.GetCellIndex(InputSize, _activeFlags, _interactionWeights, _groupIndex)
 
                     For _maskIndex = 1 To Index
 
@@ -217,7 +217,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
 
                             For _cycleCount = 1 To _altComboCount
 
-                                RankStatistics.CellIndex(InputSize, bdh, _interactionWeights, _levelOffset)
+                                RankStatistics.GetCellIndex(InputSize, bdh, _interactionWeights, _levelOffset)
 
                                 If _residual > 0.0 Then
 
@@ -280,7 +280,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
 
         For Index = 1 To _lowIndex
 
-            RankStatistics.CellIndex(InputSize, _activeFlags, _interactionWeights, _groupIndex)
+            RankStatistics.GetCellIndex(InputSize, _activeFlags, _interactionWeights, _groupIndex)
             _moments(_groupIndex) = mnv(Index)
             _cellValues(Index) = mnv(Index)
             _baseValues2(Index) = mv(Index)
