@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 Namespace Charting
-Module CurveFitMath
+Partial Module CurveFitMath
 	''' <summary>
 	''' Solves L·Lᵀ·x = b in place in vector, using the packed factor that CholeskyDecompose leaves
 	''' in matrix. Row r of the 1-based packed lower triangle starts at r(r-1)/2 + 1 and has its

@@ -98,7 +98,7 @@ Partial Friend NotInheritable Class FitReportWriter2
                         Delta = (D1 - FIT.Jacobian(k)) / NTrans
                         Weight = (NTrans - 1) * Delta
                         For kk = k To FIT.numXys
-                            J1 = CurveFitMath.KTHELEMENT(kk, k)
+                            J1 = CurveFitMath.VLoc(kk, k)
                             FIT.SSCP(J1) = FIT.SSCP(J1) + Weight * (Temp(kk) - FIT.Jacobian(kk))
                         Next kk
                     Else
@@ -117,14 +117,14 @@ Partial Friend NotInheritable Class FitReportWriter2
         ' Any column, Y included, with a near-zero centred sum of squares stops the fit with an
         ' error naming that column.
         For k = 1 To FIT.numXys
-            If FIT.SSCP(CurveFitMath.KTHELEMENT(k, k)) < FIT.FPT.Azero Then
+            If FIT.SSCP(CurveFitMath.VLoc(k, k)) < FIT.FPT.Azero Then
                 FIT.FormError = StringTable2.GetText(523289) & CStr(k) & StringTable2.GetText(823849)
                 Exit Sub
             End If
         Next k
         ' Gradient is a working copy of the triangle, so the elimination below leaves SSCP
         ' untouched until it is released.
-        NumElems = CurveFitMath.KTHELEMENT(FIT.numXys, FIT.numXys)
+        NumElems = CurveFitMath.VLoc(FIT.numXys, FIT.numXys)
         For k = 0 To NumElems
             FIT.FPT.Gradient(k) = FIT.SSCP(k)
         Next k
@@ -139,18 +139,18 @@ Partial Friend NotInheritable Class FitReportWriter2
         For k = 2 To FIT.numXys
             kj = k - 1
             For j = 1 To kj
-                M = CurveFitMath.KTHELEMENT(j, j)
+                M = CurveFitMath.VLoc(j, j)
                 If FIT.FPT.Gradient(M) <= FIT.FPT.Azero Then
                     FIT.FPT.Gradient(M) = 0
                     D1 = 0
                 Else
-                    J1 = CurveFitMath.KTHELEMENT(k, j)
+                    J1 = CurveFitMath.VLoc(k, j)
                     D1 = FIT.FPT.Gradient(J1) / FIT.FPT.Gradient(M)
                 End If
 
                 For LLL = k To FIT.numXys
-                    J1 = CurveFitMath.KTHELEMENT(LLL, k)
-                    J2 = CurveFitMath.KTHELEMENT(LLL, j)
+                    J1 = CurveFitMath.VLoc(LLL, k)
+                    J2 = CurveFitMath.VLoc(LLL, j)
                     FIT.FPT.Gradient(J1) = FIT.FPT.Gradient(J1) - FIT.FPT.Gradient(J2) * D1
                 Next LLL
 
@@ -160,16 +160,16 @@ Partial Friend NotInheritable Class FitReportWriter2
         ' Back-substitution against the reduced Y column. A skipped pivot leaves that coefficient
         ' at 0.
         For k = FIT.NumXs To 1 Step -1
-            M = CurveFitMath.KTHELEMENT(k, k)
+            M = CurveFitMath.VLoc(k, k)
             FIT.FPT.Beta(k) = 0
             If FIT.FPT.Gradient(M) <= FIT.FPT.Azero Then
                 FIT.FPT.Gradient(M) = 0
             Else
-                FIT.FPT.Beta(k) = FIT.FPT.Gradient(CurveFitMath.KTHELEMENT(FIT.numXys, k)) / FIT.FPT.Gradient(M)
+                FIT.FPT.Beta(k) = FIT.FPT.Gradient(CurveFitMath.VLoc(FIT.numXys, k)) / FIT.FPT.Gradient(M)
                 If Not k = FIT.NumXs Then
                     kj = k + 1
                     For j = kj To FIT.NumXs
-                        FIT.FPT.Beta(k) = FIT.FPT.Beta(k) - FIT.FPT.Beta(j) * FIT.FPT.Gradient(CurveFitMath.KTHELEMENT(j, k)) / FIT.FPT.Gradient(M)
+                        FIT.FPT.Beta(k) = FIT.FPT.Beta(k) - FIT.FPT.Beta(j) * FIT.FPT.Gradient(CurveFitMath.VLoc(j, k)) / FIT.FPT.Gradient(M)
                     Next j
                 End If
             End If
