@@ -3,7 +3,7 @@ Option Explicit On
 
 Namespace Charting
     ''' <summary>Helpers for 2 x 2 and r x c table computations.</summary>
-    Module TableUtil
+    Partial Module TableUtil
 
         ''' <summary>ln C(n, k), the log of the number of ways to choose k of n; -1E+300 when k is outside 0..n.</summary>
         Public Function LogChoose(ByVal n As Double, ByVal k As Double) As Double
