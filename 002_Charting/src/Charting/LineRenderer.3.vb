@@ -380,11 +380,11 @@ Partial Module LineRenderer
                 intercept = regression.Intercept
                 slope = regression.Slope
             Case ChartStructures.MultipleRegressionDataEnum.LinearRegLineYX_1
-                intercept = regression.InterceptYX
-                slope = regression.SlopeYX
+                intercept = regression.InverseIntercept
+                slope = regression.InverseSlope
             Case ChartStructures.MultipleRegressionDataEnum.OrthoRegLine
-                intercept = regression.InterceptOrtho
-                slope = regression.SlopeOrtho
+                intercept = regression.OrthoIntercept
+                slope = regression.OrthoSlope
             Case ChartStructures.MultipleRegressionDataEnum.RobustRegM
                 intercept = regression.InterceptRobustM
                 slope = regression.SlopeRobustM
@@ -462,11 +462,11 @@ Partial Module LineRenderer
                 intercept = regression.Intercept
                 slope = regression.Slope
             Case ChartStructures.MultipleRegressionDataEnum.LinearRegLineYX_1
-                intercept = regression.InterceptYX
-                slope = regression.SlopeYX
+                intercept = regression.InverseIntercept
+                slope = regression.InverseSlope
             Case ChartStructures.MultipleRegressionDataEnum.OrthoRegLine
-                intercept = regression.InterceptOrtho
-                slope = regression.SlopeOrtho
+                intercept = regression.OrthoIntercept
+                slope = regression.OrthoSlope
             Case ChartStructures.MultipleRegressionDataEnum.RobustRegM
                 intercept = regression.InterceptRobustM
                 slope = regression.SlopeRobustM

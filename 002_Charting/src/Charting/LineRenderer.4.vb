@@ -10,20 +10,20 @@ Namespace Charting
             ' and the style Select below then draws nothing.
             Select Case fitType
                 Case 28
-                    intercept = regData.LinRegIntercept
-                    slope = regData.LinRegSlope
+                    intercept = regData.Intercept
+                    slope = regData.Slope
                 Case 31
-                    intercept = regData.LinRegXYIntercept
-                    slope = regData.LinRegXYSlope
+                    intercept = regData.InverseIntercept
+                    slope = regData.InverseSlope
                 Case 32
-                    intercept = regData.OrthRegIntercept
-                    slope = regData.OrthRegSlope
+                    intercept = regData.OrthoIntercept
+                    slope = regData.OrthoSlope
                 Case 29
-                    intercept = regData.RobustMIntercept
-                    slope = regData.RobustMSlope
+                    intercept = regData.InterceptRobustM
+                    slope = regData.SlopeRobustM
                 Case 30
-                    intercept = regData.QuantileIntercept
-                    slope = regData.QuantileSlope
+                    intercept = regData.InterceptRobustQ
+                    slope = regData.SlopeRobustQ
                 Case 52
                     intercept = regData.DemingIntercept
                     slope = regData.DemingSlope

@@ -21,14 +21,52 @@ Partial Module ChartStructures
         Public R2 As Double
         Public Slope As Double
         Public Intercept As Double
-        Public SlopeYX As Double
-        Public InterceptYX As Double
-        Public SlopeOrtho As Double
-        Public InterceptOrtho As Double
+        Public InverseSlope As Double
+        Public InverseIntercept As Double
+        Public OrthoSlope As Double
+        Public OrthoIntercept As Double
+        ' The running weighted sums and the fit that ChartHelpers.UpdateFitStatistics makes of them (ModelType 0:
+        ' with intercept, 1: through the origin), and the group line through the center and group points.
+        Public Active As Boolean
+        Public ModelType As Integer
+        Public SumWeights As Double
+        Public SumX As Double
+        Public SumY As Double
+        Public SumX2 As Double
+        Public SumY2 As Double
+        Public SumXY As Double
+        Public SSX As Double
+        Public SSY As Double
+        Public SSXY As Double
+        Public MeanX As Double
+        Public MeanY As Double
+        Public DF As Double
+        Public MSE As Double
+        Public RootMSE As Double
+        Public RSquared As Double
+        Public UseGroupLine As Boolean
+        Public LineSlope As Double
+        Public LineIntercept As Double
+        Public LineSlope2 As Double
+        Public LineIntercept2 As Double
+        Public CenterX1 As Double
+        Public CenterX2 As Double
+        Public CenterY1 As Double
+        Public CenterY2 As Double
+        Public GroupX1 As Double
+        Public GroupX2 As Double
+        Public GroupX3 As Double
+        Public GroupX4 As Double
+        Public GroupY1 As Double
+        Public GroupY2 As Double
+        Public GroupY3 As Double
+        Public GroupY4 As Double
         Public SlopeRobustM As Double
         Public InterceptRobustM As Double
         Public SlopeRobustQ As Double
         Public InterceptRobustQ As Double
+        Public DemingSlope As Double
+        Public DemingIntercept As Double
     End Structure
 
     ''' <summary>The points of one bin used by the geometric trend-line modes.</summary>
