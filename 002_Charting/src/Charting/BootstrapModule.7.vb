@@ -253,10 +253,10 @@ Partial Module BootstrapModule
                                         halfWidth = CInt(plot.Axis(0).Line.Group(0).Style.Width / 2)
                                     End If
                                     If xValue <= plot.Axis(3).Ref.Maximum Then
-                                        LineRenderer.DrawDataLine(_LineDirection.Horizontal, leftEdge + halfWidth, _
+                                        LineRenderer.DrawPlotLine(_LineDirection.Horizontal, leftEdge + halfWidth, _
                                         yPixel, xPixel, yPixel, groupIndex, plot.DataLine(0).Line, plot.Symbols, gr)
                                     Else
-                                        LineRenderer.DrawDataLine(_LineDirection.Horizontal, leftEdge + halfWidth, _
+                                        LineRenderer.DrawPlotLine(_LineDirection.Horizontal, leftEdge + halfWidth, _
                                         yPixel, rightEdge - halfWidth, yPixel, groupIndex, plot.DataLine(0).Line, plot.Symbols, gr)
                                     End If
                                 End If
@@ -275,10 +275,10 @@ Partial Module BootstrapModule
                                         halfWidth = CInt(plot.Axis(1).Line.Group(0).Style.Width / 2)
                                     End If
                                     If xValue >= plot.Axis(3).Ref.Minimum Then
-                                        LineRenderer.DrawDataLine(_LineDirection.Horizontal, xPixel, _
+                                        LineRenderer.DrawPlotLine(_LineDirection.Horizontal, xPixel, _
                                         yPixel, rightEdge - halfWidth, yPixel, groupIndex, plot.DataLine(1).Line, plot.Symbols, gr)
                                     Else
-                                        LineRenderer.DrawDataLine(_LineDirection.Horizontal, leftEdge + halfWidth, _
+                                        LineRenderer.DrawPlotLine(_LineDirection.Horizontal, leftEdge + halfWidth, _
                                         yPixel, rightEdge - halfWidth, yPixel, groupIndex, plot.DataLine(1).Line, plot.Symbols, gr)
                                     End If
                                 End If
@@ -297,10 +297,10 @@ Partial Module BootstrapModule
                                         halfWidth = CInt(plot.Axis(2).Line.Group(0).Style.Width / 2)
                                     End If
                                     If yValue >= plot.Axis(0).Ref.Minimum Then
-                                        LineRenderer.DrawDataLine(_LineDirection.Vertical, xPixel, _
+                                        LineRenderer.DrawPlotLine(_LineDirection.Vertical, xPixel, _
                                         yPixel, xPixel, topEdge + halfWidth, groupIndex, plot.DataLine(2).Line, plot.Symbols, gr)
                                     Else
-                                        LineRenderer.DrawDataLine(_LineDirection.Vertical, xPixel, _
+                                        LineRenderer.DrawPlotLine(_LineDirection.Vertical, xPixel, _
                                         bottomEdge - halfWidth, xPixel, topEdge + halfWidth, groupIndex, plot.DataLine(2).Line, plot.Symbols, gr)
                                     End If
                                 End If
@@ -320,10 +320,10 @@ Partial Module BootstrapModule
                                         halfWidth = CInt(plot.Axis(3).Line.Group(0).Style.Width / 2)
                                     End If
                                     If yValue <= plot.Axis(0).Ref.Maximum Then
-                                        LineRenderer.DrawDataLine(_LineDirection.Vertical, xPixel, _
+                                        LineRenderer.DrawPlotLine(_LineDirection.Vertical, xPixel, _
                                         yPixel, xPixel, bottomEdge - halfWidth, groupIndex, plot.DataLine(3).Line, plot.Symbols, gr)
                                     Else
-                                        LineRenderer.DrawDataLine(_LineDirection.Vertical, xPixel, _
+                                        LineRenderer.DrawPlotLine(_LineDirection.Vertical, xPixel, _
                                         bottomEdge - halfWidth, xPixel, topEdge + halfWidth, groupIndex, plot.DataLine(3).Line, plot.Symbols, gr)
                                     End If
                                 End If

@@ -437,9 +437,9 @@ Partial Module ChartHelpers
                                 ' Past the right end of the range, the line is clipped at the
                                 ' extended right edge.
                                 If (xValue <= plot.Axis(3).Ref.Maximum) Then
-                                    Call LineRenderer.DrawDataLine(_LineDirection.Horizontal, pLftNew + halfWidth, yPix, xPix, yPix, grp, plot.DataLine(0).Line, plot.Symbols, canvas)
+                                    Call LineRenderer.DrawPlotLine(_LineDirection.Horizontal, pLftNew + halfWidth, yPix, xPix, yPix, grp, plot.DataLine(0).Line, plot.Symbols, canvas)
                                 Else
-                                    Call LineRenderer.DrawDataLine(_LineDirection.Horizontal, pLftNew + halfWidth, yPix, pRgtNew - halfWidth, yPix, grp, plot.DataLine(0).Line, plot.Symbols, canvas)
+                                    Call LineRenderer.DrawPlotLine(_LineDirection.Horizontal, pLftNew + halfWidth, yPix, pRgtNew - halfWidth, yPix, grp, plot.DataLine(0).Line, plot.Symbols, canvas)
                                 End If
                             End If
                         End If
@@ -457,9 +457,9 @@ Partial Module ChartHelpers
                                 ' Left of the range, the line spans the whole extended frame
                                 ' width.
                                 If (xValue >= plot.Axis(3).Ref.Minimum) Then
-                                    Call LineRenderer.DrawDataLine(_LineDirection.Horizontal, xPix, yPix, pRgtNew - halfWidth, yPix, grp, plot.DataLine(1).Line, plot.Symbols, canvas)
+                                    Call LineRenderer.DrawPlotLine(_LineDirection.Horizontal, xPix, yPix, pRgtNew - halfWidth, yPix, grp, plot.DataLine(1).Line, plot.Symbols, canvas)
                                 Else
-                                    Call LineRenderer.DrawDataLine(_LineDirection.Horizontal, pLftNew + halfWidth, yPix, pRgtNew - halfWidth, yPix, grp, plot.DataLine(1).Line, plot.Symbols, canvas)
+                                    Call LineRenderer.DrawPlotLine(_LineDirection.Horizontal, pLftNew + halfWidth, yPix, pRgtNew - halfWidth, yPix, grp, plot.DataLine(1).Line, plot.Symbols, canvas)
                                 End If
                             End If
                         End If
@@ -477,9 +477,9 @@ Partial Module ChartHelpers
                                 ' Below the range, the vertical line spans the whole extended
                                 ' frame height.
                                 If (yValue >= plot.Axis(0).Ref.Minimum) Then
-                                    Call LineRenderer.DrawDataLine(_LineDirection.Vertical, xPix, yPix, xPix, pBotNew + halfWidth, grp, plot.DataLine(2).Line, plot.Symbols, canvas)
+                                    Call LineRenderer.DrawPlotLine(_LineDirection.Vertical, xPix, yPix, xPix, pBotNew + halfWidth, grp, plot.DataLine(2).Line, plot.Symbols, canvas)
                                 Else
-                                    Call LineRenderer.DrawDataLine(_LineDirection.Vertical, xPix, pTopNew - halfWidth, xPix, pBotNew + halfWidth, grp, plot.DataLine(2).Line, plot.Symbols, canvas)
+                                    Call LineRenderer.DrawPlotLine(_LineDirection.Vertical, xPix, pTopNew - halfWidth, xPix, pBotNew + halfWidth, grp, plot.DataLine(2).Line, plot.Symbols, canvas)
 
                                 End If
                             End If
@@ -497,9 +497,9 @@ Partial Module ChartHelpers
                                 ' Above the range, the vertical line spans the whole extended
                                 ' frame height.
                                 If (yValue <= plot.Axis(0).Ref.Maximum) Then
-                                    Call LineRenderer.DrawDataLine(_LineDirection.Vertical, xPix, yPix, xPix, pTopNew - halfWidth, grp, plot.DataLine(3).Line, plot.Symbols, canvas)
+                                    Call LineRenderer.DrawPlotLine(_LineDirection.Vertical, xPix, yPix, xPix, pTopNew - halfWidth, grp, plot.DataLine(3).Line, plot.Symbols, canvas)
                                 Else
-                                    Call LineRenderer.DrawDataLine(_LineDirection.Vertical, xPix, pTopNew - halfWidth, xPix, pBotNew + halfWidth, grp, plot.DataLine(3).Line, plot.Symbols, canvas)
+                                    Call LineRenderer.DrawPlotLine(_LineDirection.Vertical, xPix, pTopNew - halfWidth, xPix, pBotNew + halfWidth, grp, plot.DataLine(3).Line, plot.Symbols, canvas)
                                 End If
                             End If
                         End If

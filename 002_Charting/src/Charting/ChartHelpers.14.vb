@@ -345,9 +345,9 @@ Partial Module ChartHelpers
                             ' the point. The other three sides clamp the same way against their
                             ' own bounds.
                             If xVal <= plot.Axis(3).Ref.Maximum Then
-                                Call LineRenderer.DrawDataLine(_LineDirection.Horizontal, boundX1 + halfWidth, ptY, ptX, ptY, grp, plot.DataLine(0).Line, plot.Symbols, gr)
+                                Call LineRenderer.DrawPlotLine(_LineDirection.Horizontal, boundX1 + halfWidth, ptY, ptX, ptY, grp, plot.DataLine(0).Line, plot.Symbols, gr)
                             Else
-                                Call LineRenderer.DrawDataLine(_LineDirection.Horizontal, boundX1 + halfWidth, ptY, boundX2 - halfWidth, ptY, grp, plot.DataLine(0).Line, plot.Symbols, gr)
+                                Call LineRenderer.DrawPlotLine(_LineDirection.Horizontal, boundX1 + halfWidth, ptY, boundX2 - halfWidth, ptY, grp, plot.DataLine(0).Line, plot.Symbols, gr)
                             End If
                         End If
                     End If
@@ -359,9 +359,9 @@ Partial Module ChartHelpers
                                 halfWidth = CInt(plot.Axis(1).Line.Group(0).Style.Width / 2)
                             End If
                             If xVal >= plot.Axis(3).Ref.Minimum Then
-                                Call LineRenderer.DrawDataLine(_LineDirection.Horizontal, ptX, ptY, boundX2 - halfWidth, ptY, grp, plot.DataLine(1).Line, plot.Symbols, gr)
+                                Call LineRenderer.DrawPlotLine(_LineDirection.Horizontal, ptX, ptY, boundX2 - halfWidth, ptY, grp, plot.DataLine(1).Line, plot.Symbols, gr)
                             Else
-                                Call LineRenderer.DrawDataLine(_LineDirection.Horizontal, boundX1 + halfWidth, ptY, boundX2 - halfWidth, ptY, grp, plot.DataLine(1).Line, plot.Symbols, gr)
+                                Call LineRenderer.DrawPlotLine(_LineDirection.Horizontal, boundX1 + halfWidth, ptY, boundX2 - halfWidth, ptY, grp, plot.DataLine(1).Line, plot.Symbols, gr)
                             End If
                         End If
                     End If
@@ -376,9 +376,9 @@ Partial Module ChartHelpers
                                 ' A vertical line from the point up to boundY2, inset by
                                 ' halfWidth. When Y is below the range, it runs from boundY1
                                 ' instead.
-                                Call LineRenderer.DrawDataLine(_LineDirection.Vertical, ptX, ptY, ptX, boundY2 + halfWidth, grp, plot.DataLine(2).Line, plot.Symbols, gr)
+                                Call LineRenderer.DrawPlotLine(_LineDirection.Vertical, ptX, ptY, ptX, boundY2 + halfWidth, grp, plot.DataLine(2).Line, plot.Symbols, gr)
                             Else
-                                Call LineRenderer.DrawDataLine(_LineDirection.Vertical, ptX, boundY1 - halfWidth, ptX, boundY2 + halfWidth, grp, plot.DataLine(2).Line, plot.Symbols, gr)
+                                Call LineRenderer.DrawPlotLine(_LineDirection.Vertical, ptX, boundY1 - halfWidth, ptX, boundY2 + halfWidth, grp, plot.DataLine(2).Line, plot.Symbols, gr)
                             End If
                         End If
                     End If
@@ -390,9 +390,9 @@ Partial Module ChartHelpers
                                 halfWidth = CInt(plot.Axis(3).Line.Group(0).Style.Width / 2)
                             End If
                             If yVal <= plot.Axis(0).Ref.Maximum Then
-                                Call LineRenderer.DrawDataLine(_LineDirection.Vertical, ptX, ptY, ptX, boundY1 - halfWidth, grp, plot.DataLine(3).Line, plot.Symbols, gr)
+                                Call LineRenderer.DrawPlotLine(_LineDirection.Vertical, ptX, ptY, ptX, boundY1 - halfWidth, grp, plot.DataLine(3).Line, plot.Symbols, gr)
                             Else
-                                Call LineRenderer.DrawDataLine(_LineDirection.Vertical, ptX, boundY1 - halfWidth, ptX, boundY2 + halfWidth, grp, plot.DataLine(3).Line, plot.Symbols, gr)
+                                Call LineRenderer.DrawPlotLine(_LineDirection.Vertical, ptX, boundY1 - halfWidth, ptX, boundY2 + halfWidth, grp, plot.DataLine(3).Line, plot.Symbols, gr)
                             End If
                         End If
                     End If

@@ -538,5 +538,27 @@ Partial Module LineRenderer
 		End If
 	End Sub
 
+	''' <summary>
+	''' Draws the line from (px1, py1) to (px2, py2) in the format of group groupIndex of LineData, its fill
+	''' following the symbols when the lines are formatted by group.
+	''' </summary>
+	Friend Sub DrawPlotLine(ByVal Direction As _LineDirection, ByVal px1 As Integer, ByVal py1 As Integer, ByVal px2 As Integer, ByVal py2 As Integer, ByVal groupIndex As Integer, ByVal LineData As LineGroupsStructure, ByVal Symbols As SymbolGroupsStructure, ByRef g As System.Drawing.Graphics)
+		LineData.Grp = groupIndex
+		DrawSimpleLine(Direction, px1, py1, px2, py2, GetLineFormat(LineData, Symbols), g)
+	End Sub
+
+	''' <summary>
+	''' Draws the line of a dot plot from (x1, y1) to (x2, y2), given along the category and value axes, in the
+	''' format of group groupIndex, clipped to the axes; Rotated charts have the categories on the vertical axis.
+	''' </summary>
+	Friend Sub DrawPlotLine(ByVal Rotated As Boolean, ByVal VertDirection As Integer, ByVal groupIndex As Integer, ByVal x1 As Integer, ByVal y1 As Integer,
+				   ByVal x2 As Integer, ByVal y2 As Integer, ByVal LineData As LineGroupsStructure, ByVal FillData As FillGroupsStructure, ByVal MetaType As MetaType, ByRef g As System.Drawing.Graphics)
+		LineData.Grp = groupIndex
+		If Rotated Then
+			DrawConnector(_LineDirection.Horizontal, y1, x1, y2, x2, LineData, FillData, MetaType, g)
+		Else
+			DrawConnector(_LineDirection.Vertical, x1, y1, x2, y2, LineData, FillData, MetaType, g)
+		End If
+	End Sub
 End Module
 End Namespace

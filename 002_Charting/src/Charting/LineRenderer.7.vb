@@ -192,6 +192,15 @@ Partial Module LineRenderer
 
     End Function
 
+    ''' <summary>
+    ''' The group whose format group number grp takes: groups 1 to numGroups in turn (group numGroups + 1 takes
+    ''' group 1's format); 0, the base format, and numbers with no groups stay as they are.
+    ''' </summary>
+    Friend Function GetGroupIndex(ByVal grp As Integer, ByVal numGroups As Integer) As Integer
+        If grp < 1 Or numGroups < 1 Then Return grp
+        Return ((grp - 1) Mod numGroups) + 1
+    End Function
+
     Friend Function GetCurrentSymbol(ByVal symbolGroups As SymbolGroupsStructure) As SymbolStructure
 
         Dim groupIndex As Integer = GetGroupIndex(symbolGroups.Grp, symbolGroups.NumGroups)
