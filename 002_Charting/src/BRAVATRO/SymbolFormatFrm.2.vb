@@ -45,7 +45,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                             If i <= ReportSettings.LastSymbolButtonIndex Then AxisRangeCalculator.DrawSymbolImage(3, LineRenderer.GetCurrentSymbol(SymbolGroups), _formatButtons(i).Image)
                         Else
                             SymbolGroups.Group(i) = CType(ReportSettings.TIFFDefaultSymbols.Symbols2(i).Clone(), SymbolStructure)
-                            If i <= ReportSettings.LastSymbolButtonIndex Then AxisRangeCalculator.DrawSymbolImageAlt(3, LineRenderer.GetCurrentSymbol(SymbolGroups), _formatButtons(i).Image)
+                            If i <= ReportSettings.LastSymbolButtonIndex Then AxisRangeCalculator.DrawSymbolImage(3, LineRenderer.GetCurrentSymbol(SymbolGroups), _formatButtons(i).Image)
                         End If
                     Next i
                     ' The sample is drawn once, after every group has been replaced.
@@ -80,7 +80,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                                         If UseSingleBase Then
                                             AxisRangeCalculator.DrawSymbolImage(3, LineRenderer.GetCurrentSymbol(SymbolGroups), _formatButtons(i).Image)
                                         Else
-                                            AxisRangeCalculator.DrawSymbolImageAlt(3, LineRenderer.GetCurrentSymbol(SymbolGroups), _formatButtons(i).Image)
+                                            AxisRangeCalculator.DrawSymbolImage(3, LineRenderer.GetCurrentSymbol(SymbolGroups), _formatButtons(i).Image)
                                         End If
                                     End If
                                 Next i
@@ -141,7 +141,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                             If UseSingleBase Then
                                 AxisRangeCalculator.DrawSymbolImage(3, LineRenderer.GetCurrentSymbol(SymbolGroups), _formatButtons(i).Image)
                             Else
-                                AxisRangeCalculator.DrawSymbolImageAlt(3, LineRenderer.GetCurrentSymbol(SymbolGroups), _formatButtons(i).Image)
+                                AxisRangeCalculator.DrawSymbolImage(3, LineRenderer.GetCurrentSymbol(SymbolGroups), _formatButtons(i).Image)
                             End If
                         End If
                     Next i
@@ -175,7 +175,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                                         If UseSingleBase Then
                                             AxisRangeCalculator.DrawSymbolImage(3, LineRenderer.GetCurrentSymbol(SymbolGroups), _formatButtons(i).Image)
                                         Else
-                                            AxisRangeCalculator.DrawSymbolImageAlt(3, LineRenderer.GetCurrentSymbol(SymbolGroups), _formatButtons(i).Image)
+                                            AxisRangeCalculator.DrawSymbolImage(3, LineRenderer.GetCurrentSymbol(SymbolGroups), _formatButtons(i).Image)
                                         End If
                                     End If
                                 Next i
@@ -258,7 +258,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
             AxisRangeCalculator.DrawSymbolImage(3, LineRenderer.GetCurrentSymbol(SymbolGroups), _formatButtons(SymbolGroups.Grp).Image)
         Else
             LineRenderer.ApplyPresetSymbol(ComboBox1.SelectedIndex + 1, SymbolGroups.Group(SymbolGroups.Grp))
-            AxisRangeCalculator.DrawSymbolImageAlt(3, LineRenderer.GetCurrentSymbol(SymbolGroups), _formatButtons(SymbolGroups.Grp).Image)
+            AxisRangeCalculator.DrawSymbolImage(3, LineRenderer.GetCurrentSymbol(SymbolGroups), _formatButtons(SymbolGroups.Grp).Image)
         End If
         DrawSample()
     End Sub

@@ -235,18 +235,18 @@ Partial Module AxisLayoutModule
                         ' Because RefVals is ByRef, the caller sees the text of the last label
                         ' drawn.
                         RefVals.RefVals(0).RefValTxt.Text = .LabelY.Text
-                        AxisRangeCalculator.DrawRefValText(RefVals.RefVals(0).RefValTxt, RefVals.MaxTextWidth, .LabelY.Height, XLoc, YLoc, 1, GObj)
+                        AxisRangeCalculator.DrawText(RefVals.RefVals(0).RefValTxt, RefVals.MaxTextWidth, .LabelY.Height, XLoc, YLoc, 1, GObj)
                     End If
                     ' ShowLowerLabels hides only the lower-limit labels.
                     If .LabelLower.IsInRange And ShowLowerLabels Then
                         YLoc = (.LabelLower.Value * AxisDefs.Slope(AxisDefs.iY)) + AxisDefs.Intercept(AxisDefs.iY)
                         RefVals.RefVals(0).RefValTxt.Text = .LabelLower.Text
-                        AxisRangeCalculator.DrawRefValText(RefVals.RefVals(0).RefValTxt, RefVals.MaxTextWidth, .LabelLower.Height, XLoc, YLoc, 1, GObj)
+                        AxisRangeCalculator.DrawText(RefVals.RefVals(0).RefValTxt, RefVals.MaxTextWidth, .LabelLower.Height, XLoc, YLoc, 1, GObj)
                     End If
                     If .LabelUpper.IsInRange Then
                         YLoc = (.LabelUpper.Value * AxisDefs.Slope(AxisDefs.iY)) + AxisDefs.Intercept(AxisDefs.iY)
                         RefVals.RefVals(0).RefValTxt.Text = .LabelUpper.Text
-                        AxisRangeCalculator.DrawRefValText(RefVals.RefVals(0).RefValTxt, RefVals.MaxTextWidth, .LabelUpper.Height, XLoc, YLoc, 1, GObj)
+                        AxisRangeCalculator.DrawText(RefVals.RefVals(0).RefValTxt, RefVals.MaxTextWidth, .LabelUpper.Height, XLoc, YLoc, 1, GObj)
                     End If
                 End With
             Next Group

@@ -444,7 +444,7 @@ Namespace Charting
                                         ' Despite its name, fModBoxHeight holds the left x
                                         ' position of the custom title.
                                         fModBoxHeight = Legend.Left + (Legend.MarginInside(0)) + (Legend.Entry(Legend.EntryId).HortSymbol)
-                                        AxisRangeCalculator.cDrawText(tempTitle, fModBoxWidth, VertLabCenter, fModBoxHeight, pos, 1, g)
+                                        AxisRangeCalculator.DrawText(tempTitle, fModBoxWidth, VertLabCenter, fModBoxHeight, pos, 1, g)
                                         ' In orientation 0 the title sits above the label, so the
                                         ' label moves down by the title height. Orientation 1
                                         ' instead shifts every entry by MaxTitleHeight so the rows
@@ -485,7 +485,7 @@ Namespace Charting
                                     End If
 
 
-                                    AxisRangeCalculator.cDrawText(temp, TextWidth, ModBoxHeight, flmod, VertLabCenter, 1, g)
+                                    AxisRangeCalculator.DrawText(temp, TextWidth, ModBoxHeight, flmod, VertLabCenter, 1, g)
 
 
                                     If Legend.GLabSymDisplayType <> 2 Then

@@ -371,7 +371,7 @@ Partial Module BoxPlotModule
                                 EntryWidth = Legend.Entry(Legend.EntryId).WidthEntry
                                 HPos2 = Legend.Left + Legend.MarginInside(0) + _
                                         Legend.Entry(Legend.EntryId).HortSymbol
-                                Call AxisRangeCalculator.PutTextIntoRectangle(abc_Title, EntryWidth, TitleHeight, _
+                                Call AxisRangeCalculator.DrawText(abc_Title, EntryWidth, TitleHeight, _
                                                                               CInt(HPos2), VPos2, 1, g)
                                 ' In orientation 0 the title sits above the sample, so the sample
                                 ' and text start below it.
@@ -416,7 +416,7 @@ Partial Module BoxPlotModule
                                 VertSpace = Math.Abs(VS - TH)
                                 VPos1 = CInt(VPos1 + VertSpace * 0.5)
                             End If
-                            Call AxisRangeCalculator.PutTextIntoRectangle(ltitle, TW, VS, HPos1, VPos1, 1, g)
+                            Call AxisRangeCalculator.DrawText(ltitle, TW, VS, HPos1, VPos1, 1, g)
 
                     End Select
 

@@ -187,7 +187,7 @@ Partial Module BoxPlotModule
                             If plot.Legend.SLab(index).CustomTitle = 1 Then
                                 titleEntryWidth = plot.Legend.Entry(plot.Legend.EntryId).WidthEntry
                                 titleX = plot.Legend.Left + plot.Legend.MarginInside(0) + plot.Legend.Entry(plot.Legend.EntryId).HortSymbol
-                                AxisRangeCalculator.DrawTextLine(titleLine, titleEntryWidth, titleHeight, CInt(titleX), entryTop, 1, g)
+                                AxisRangeCalculator.DrawText(titleLine, titleEntryWidth, titleHeight, CInt(titleX), entryTop, 1, g)
                                 ' In orientation 0 the title is stacked above its own text. In
                                 ' orientation 1 every entry is pushed down by its MaxTitleHeight
                                 ' so texts line up across the row.
@@ -214,7 +214,7 @@ Partial Module BoxPlotModule
                                 titleGap = Math.Abs(plot.Legend.MaxTHeight - textHeight)
                                 textX = CSng(textX + titleGap * 0.15)
                             End If
-                            AxisRangeCalculator.DrawTextLine(textLine, textWidth, boxHeight, CInt(textX), textY, 1, g)
+                            AxisRangeCalculator.DrawText(textLine, textWidth, boxHeight, CInt(textX), textY, 1, g)
                             LineRenderer.DrawSymbol(symbol, symbolX, symbolY, g)
                     End Select
                     Select Case plot.Legend.VertSpacingType
@@ -440,7 +440,7 @@ Partial Module BoxPlotModule
                             If legend.GLab(groupIndex).CustomTitle = 1 Then
                                 titleEntryWidth = legend.Entry(legend.EntryId).WidthEntry
                                 titleX = legend.Left + legend.MarginInside(0) + legend.Entry(legend.EntryId).HortSymbol
-                                AxisRangeCalculator.DrawTextLine(titleLine, titleEntryWidth, titleHeight, CInt(titleX), entryTop, 1, g)
+                                AxisRangeCalculator.DrawText(titleLine, titleEntryWidth, titleHeight, CInt(titleX), entryTop, 1, g)
                                 If legend.Orientation = 0 Then
                                     entryTop = CInt(entryTop + titleHeight)
                                 End If
@@ -459,7 +459,7 @@ Partial Module BoxPlotModule
                                 titleGap = Math.Abs(legend.MaxTHeight - textHeight)
                                 textX = CSng(textX + titleGap * 0.15)
                             End If
-                            AxisRangeCalculator.DrawTextLine(textLine, textWidth, boxHeight, CInt(textX), textY, 1, g)
+                            AxisRangeCalculator.DrawText(textLine, textWidth, boxHeight, CInt(textX), textY, 1, g)
                             If (legend.GLabSymDisplayType = 0) Then
                                 If isBoxPlot = 1 Then
                                     ' Box plots draw two squares, one radius above and one radius

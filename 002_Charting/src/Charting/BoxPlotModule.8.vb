@@ -92,7 +92,7 @@ Partial Module BoxPlotModule
         For I = 1 To BPD.PD.N
             ' Values are converted to the axis scale before sorting, so ranks and quartiles follow
             ' the plotted scale, such as log.
-            SortData(I) = ScaleConverter.DataScale(XYData(I).Y, BPD.Axis(BPD.Meta.LoNum).Scale, BPD.Axis(BPD.Meta.LoNum).LogBaseId)
+            SortData(I) = AxisRangeCalculator.TransformValue(XYData(I).Y, BPD.Axis(BPD.Meta.LoNum).Scale, BPD.Axis(BPD.Meta.LoNum).LogBaseId)
         Next I
 
         RankUtilities.SortIndices2(BPD.PD.N, SortData, SortedIndex)
@@ -132,7 +132,7 @@ Partial Module BoxPlotModule
 
         Dim I As Integer
         For I = 1 To BPD.PD.N
-            SortData(I) = ScaleConverter.DataScale(XYData(I).Y, BPD.Axis(BPD.Meta.LoNum).Scale, BPD.Axis(BPD.Meta.LoNum).LogBaseId)
+            SortData(I) = AxisRangeCalculator.TransformValue(XYData(I).Y, BPD.Axis(BPD.Meta.LoNum).Scale, BPD.Axis(BPD.Meta.LoNum).LogBaseId)
         Next I
         ' With no user error input, both error arrays keep the zeros set by ReDim.
         Select Case UserErrInType
@@ -141,13 +141,13 @@ Partial Module BoxPlotModule
                 For I = 1 To BPD.PD.N
                     ' Delta bounds are built in data units before scaling. For example, Y=10 with
                     ' a delta of 2 gives 12 and 8, which stay symmetric only on a linear axis.
-                    SortUpperErr(I) = ScaleConverter.DataScale(XYData(I).Y + XYData(I).ErrY.UserDelta, BPD.Axis(BPD.Meta.LoNum).Scale, BPD.Axis(BPD.Meta.LoNum).LogBaseId)
-                    SortLowerErr(I) = ScaleConverter.DataScale(XYData(I).Y - XYData(I).ErrY.UserDelta, BPD.Axis(BPD.Meta.LoNum).Scale, BPD.Axis(BPD.Meta.LoNum).LogBaseId)
+                    SortUpperErr(I) = AxisRangeCalculator.TransformValue(XYData(I).Y + XYData(I).ErrY.UserDelta, BPD.Axis(BPD.Meta.LoNum).Scale, BPD.Axis(BPD.Meta.LoNum).LogBaseId)
+                    SortLowerErr(I) = AxisRangeCalculator.TransformValue(XYData(I).Y - XYData(I).ErrY.UserDelta, BPD.Axis(BPD.Meta.LoNum).Scale, BPD.Axis(BPD.Meta.LoNum).LogBaseId)
                 Next I
             Case _UserErrorInputType.Bounds
                 For I = 1 To BPD.PD.N
-                    SortUpperErr(I) = ScaleConverter.DataScale(XYData(I).ErrY.UserUpperBound, BPD.Axis(BPD.Meta.LoNum).Scale, BPD.Axis(BPD.Meta.LoNum).LogBaseId)
-                    SortLowerErr(I) = ScaleConverter.DataScale(XYData(I).ErrY.UserLowerBound, BPD.Axis(BPD.Meta.LoNum).Scale, BPD.Axis(BPD.Meta.LoNum).LogBaseId)
+                    SortUpperErr(I) = AxisRangeCalculator.TransformValue(XYData(I).ErrY.UserUpperBound, BPD.Axis(BPD.Meta.LoNum).Scale, BPD.Axis(BPD.Meta.LoNum).LogBaseId)
+                    SortLowerErr(I) = AxisRangeCalculator.TransformValue(XYData(I).ErrY.UserLowerBound, BPD.Axis(BPD.Meta.LoNum).Scale, BPD.Axis(BPD.Meta.LoNum).LogBaseId)
                 Next I
         End Select
 
@@ -243,11 +243,11 @@ Partial Module BoxPlotModule
                             vert = 0
                         End If
                         With BPD.Axis(horz)
-                            XTemp = ScaleConverter.DataScale(CDbl(BPD.ExtraSymbols.Ref(I).LocationX), .Scale, .LogBaseId)
+                            XTemp = AxisRangeCalculator.TransformValue(CDbl(BPD.ExtraSymbols.Ref(I).LocationX), .Scale, .LogBaseId)
                             X = CSng(AxisGeometry.ToPixel(XTemp, XTemp, .Intercept, .Slope))
                         End With
                         With BPD.Axis(vert)
-                            YTemp = ScaleConverter.DataScale(CDbl(BPD.ExtraSymbols.Ref(I).LocationY), .Scale, .LogBaseId)
+                            YTemp = AxisRangeCalculator.TransformValue(CDbl(BPD.ExtraSymbols.Ref(I).LocationY), .Scale, .LogBaseId)
                             Y = CSng(AxisGeometry.ToPixel(YTemp, YTemp, .Intercept, .Slope))
                         End With
 

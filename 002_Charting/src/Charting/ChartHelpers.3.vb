@@ -30,19 +30,19 @@ Partial Module ChartHelpers
 
         'first row
         For i = 1 To Tolerances.LayoutConstants.Row1Count
-            ScaleConverter.DrawButtonImage(0, Tolerances.LayoutConstants.Row1(i), p1.DDWT.B(i).Image)
+            AxisRangeCalculator.DrawSymbolImage(0, Tolerances.LayoutConstants.Row1(i), p1.DDWT.B(i).Image)
         Next i
 
         'second row
         For j = 1 To Tolerances.LayoutConstants.Row2Count
             ' Each row continues numbering where the previous row ended, so Row1Count + Row2Count
             ' + Row3Count must not exceed ButtonCount.
-            ScaleConverter.DrawButtonImage(0, Tolerances.LayoutConstants.Row2(j), p1.DDWT.B(Tolerances.LayoutConstants.Row1Count + j).Image)
+            AxisRangeCalculator.DrawSymbolImage(0, Tolerances.LayoutConstants.Row2(j), p1.DDWT.B(Tolerances.LayoutConstants.Row1Count + j).Image)
         Next j
 
         'third row
         For k = 1 To Tolerances.LayoutConstants.Row3Count
-            ScaleConverter.DrawButtonImage(0, Tolerances.LayoutConstants.Row3(k), p1.DDWT.B(Tolerances.LayoutConstants.Row1Count + Tolerances.LayoutConstants.Row2Count + k).Image)
+            AxisRangeCalculator.DrawSymbolImage(0, Tolerances.LayoutConstants.Row3(k), p1.DDWT.B(Tolerances.LayoutConstants.Row1Count + Tolerances.LayoutConstants.Row2Count + k).Image)
         Next k
 
     End Sub
@@ -72,17 +72,17 @@ Partial Module ChartHelpers
 
         'first row
         For i = 1 To Tolerances.LayoutConstants.Row1Count
-            ScaleConverter.DrawButtonImage(0, Tolerances.LayoutConstants.Row1(i), p1.DDWT.B(i).Image)
+            AxisRangeCalculator.DrawSymbolImage(0, Tolerances.LayoutConstants.Row1(i), p1.DDWT.B(i).Image)
         Next i
 
         'second row
         For j = 1 To Tolerances.LayoutConstants.Row2Count
-            ScaleConverter.DrawButtonImage(0, Tolerances.LayoutConstants.Row2(j), p1.DDWT.B(Tolerances.LayoutConstants.Row1Count + j).Image)
+            AxisRangeCalculator.DrawSymbolImage(0, Tolerances.LayoutConstants.Row2(j), p1.DDWT.B(Tolerances.LayoutConstants.Row1Count + j).Image)
         Next j
 
         'third row
         For k = 1 To Tolerances.LayoutConstants.Row3Count
-            ScaleConverter.DrawButtonImage(0, Tolerances.LayoutConstants.Row3(k), p1.DDWT.B(Tolerances.LayoutConstants.Row1Count + Tolerances.LayoutConstants.Row2Count + k).Image)
+            AxisRangeCalculator.DrawSymbolImage(0, Tolerances.LayoutConstants.Row3(k), p1.DDWT.B(Tolerances.LayoutConstants.Row1Count + Tolerances.LayoutConstants.Row2Count + k).Image)
         Next k
 
     End Sub
@@ -118,7 +118,7 @@ Partial Module ChartHelpers
         With p1
             For i = 1 To Tolerances.SymbolValues.KeyCount
                 temp.Shape.Value = Tolerances.SymbolValues.KeyCodes(i)
-                ScaleConverter.DrawButtonImage(2, temp, .DDWT.B(i).Image)
+                AxisRangeCalculator.DrawSymbolImage(2, temp, .DDWT.B(i).Image)
             Next i
         End With
     End Sub
@@ -153,19 +153,19 @@ Partial Module ChartHelpers
         With p1
             .DDWT.B(1).Text = "Name"
             temp.Shape.Value = Tolerances.SymbolTable2.KeyCodes(1)
-            ScaleConverter.DrawButtonImage(2, temp, .DDWT.B(1).Image)
+            AxisRangeCalculator.DrawSymbolImage(2, temp, .DDWT.B(1).Image)
 
             .DDWT.B(2).Text = "Name2"
             temp.Shape.Value = Tolerances.SymbolTable2.KeyCodes(2)
-            ScaleConverter.DrawButtonImage(2, temp, .DDWT.B(2).Image)
+            AxisRangeCalculator.DrawSymbolImage(2, temp, .DDWT.B(2).Image)
 
             .DDWT.B(3).Text = "Name3"
             temp.Shape.Value = Tolerances.SymbolTable2.KeyCodes(3)
-            ScaleConverter.DrawButtonImage(2, temp, .DDWT.B(3).Image)
+            AxisRangeCalculator.DrawSymbolImage(2, temp, .DDWT.B(3).Image)
 
             .DDWT.B(4).Text = "Name4"
             temp.Shape.Value = Tolerances.SymbolTable2.KeyCodes(4)
-            ScaleConverter.DrawButtonImage(2, temp, .DDWT.B(4).Image)
+            AxisRangeCalculator.DrawSymbolImage(2, temp, .DDWT.B(4).Image)
         End With
     End Sub
 
@@ -189,7 +189,7 @@ Partial Module ChartHelpers
         End With
         ' Only Row1Count buttons get images; any further slots up to ButtonCount keep none.
         For i = 1 To Tolerances.ButtonTable.Row1Count
-            ScaleConverter.DrawTableImage(0, Tolerances.ButtonTable.Row1(i), p1.DDWT.B(i).Image)
+            AxisRangeCalculator.DrawSymbolImage(0, Tolerances.ButtonTable.Row1(i), p1.DDWT.B(i).Image)
         Next
 
     End Sub
@@ -212,7 +212,7 @@ Partial Module ChartHelpers
             ReDim .DDWT.B(.DDWT.ButtonCount)
         End With
         For i = 1 To Tolerances.ButtonTable.Row1Count
-            ScaleConverter.DrawTableImage(0, Tolerances.ButtonTable.Row1(i), p1.DDWT.B(i).Image)
+            AxisRangeCalculator.DrawSymbolImage(0, Tolerances.ButtonTable.Row1(i), p1.DDWT.B(i).Image)
         Next
 
     End Sub

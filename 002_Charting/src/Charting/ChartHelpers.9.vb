@@ -321,7 +321,7 @@ Partial Module ChartHelpers
             G.Fill = CType(Tolerances.ButtonLayoutCounts.Row1(22).Clone, ChartStructures.FillStructure)
 
             G.BorderColor = Color.Black
-            AxisRangeCalculator.AddSymbolToButton(2, G, V(i).Image)
+            AxisRangeCalculator.DrawSymbolImage(2, G, V(i).Image)
             ' Tag keeps the clamped code so the chosen symbol can be read back from the button.
             V(i).Tag = CStr(G.Shape.Value)
 

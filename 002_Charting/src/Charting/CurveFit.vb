@@ -51,6 +51,13 @@ Partial Module CurveFit
         Public LPL As Double
         Public UPL As Double
         Public P_V() As PredValueType
+        ' A point of a confidence ellipse: its X and the Y of the ellipse there (ChartHelpers.BuildEllipseCurve).
+        Public XAlt As Double
+        Public Ellipse As Double
+
+        Public Function Clone() As Object
+            Return MemberwiseClone()
+        End Function
     End Structure
 
     ''' <summary>

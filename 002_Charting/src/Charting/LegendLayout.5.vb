@@ -272,7 +272,7 @@ Namespace Charting
                                 If Legend.GLab(GLabel).CustomTitle = 1 Then
                                     TempWidth = Legend.Entry(Legend.EntryId).WidthEntry
                                     x = Legend.Left + Legend.MarginInside(0) + Legend.Entry(Legend.EntryId).HortSymbol
-                                    AxisRangeCalculator.DrawTextBox(TLStructTitle, TempWidth, TitleHeight, x, TempTextY, 1, gr)
+                                    AxisRangeCalculator.DrawText(TLStructTitle, TempWidth, TitleHeight, x, TempTextY, 1, gr)
                                     ' Only vertical orientation stacks the label below its own
                                     ' title. Orientation 1 instead shifts every entry by the row's
                                     ' MaxTitleHeight so labels in a row line up.
@@ -303,7 +303,7 @@ Namespace Charting
                                     AddBlank = Math.Abs(Legend.MaxTHeight - tHeight1)
                                     x = x + (AddBlank * 0.15)
                                 End If
-                                AxisRangeCalculator.DrawTextBox(TLStructCheck, tWidth1, VertSpace, x, y, 1, gr)
+                                AxisRangeCalculator.DrawText(TLStructCheck, tWidth1, VertSpace, x, y, 1, gr)
                                 ChartSymbolHelper.DrawSymbol(SliceStruct, SymbolHortCenter, SymbolVertCenter, -45,
                                            90, gr)
                         End Select

@@ -316,7 +316,7 @@ Partial Module LegendLayout
                         'Alternate title code
                         Dim titleX As Single = (legend.Left + legend.MarginInside(0)) + legend.Entry(legend.EntryId).HortSymbol
 
-                        ScaleConverter.DrawText(titleLine, entryWidth, titleHeight, titleX, entryTop, 1, canvas)
+                        AxisRangeCalculator.DrawText(titleLine, entryWidth, titleHeight, titleX, entryTop, 1, canvas)
 
                         ' In vertical orientation the text sits below the title. Horizontal rows
                         ' offset by MaxTitleHeight instead, so every entry in a row starts at the
@@ -358,7 +358,7 @@ Partial Module LegendLayout
                     End If
 
                     'Write text
-                    ScaleConverter.DrawText(textLine, textWidth, boxHeight, textX, textY, 1, canvas)
+                    AxisRangeCalculator.DrawText(textLine, textWidth, boxHeight, textX, textY, 1, canvas)
 
                     'Draw symbol
                     LineRenderer.DrawSymbol(symbol, symbolX, symbolY, canvas)

@@ -2274,7 +2274,7 @@ Partial Module RosePlotRenderer
             boundsLeft = centerX - radius
             boundsTop = centerY - radius
             ComputeLabelPosition(labelAngle, radius, centerX, centerY, textWidth, textHeight, plot.MagnitudeLabelShiftHorizontal, plot.MagnitudeLabelShiftVertical, labelX, labelY)
-            AxisRangeCalculator.DrawTextLine(labelLine, textWidth, textHeight, CInt(labelX), CInt(labelY), 1, canvas)
+            AxisRangeCalculator.DrawText(labelLine, textWidth, textHeight, CInt(labelX), CInt(labelY), 1, canvas)
         Next magnitudeIndex
     End Sub
     Public Sub DrawReferenceCircleLabels(ByVal plot As ChartStructures.RosePlotType, ByVal centerX As Single, ByVal centerY As Single, ByRef canvas As System.Drawing.Graphics)
@@ -2391,7 +2391,7 @@ Partial Module RosePlotRenderer
             ' Text is placed by the geometric angle (tick plus reference). The text itself comes
             ' from displayAngle, so direction changes what a tick reads, not where it sits.
             ComputeLabelPosition(tickAngle + plot.ReferenceAngle, radius, centerX, centerY, textWidth, textHeight, 0, 0, labelX, labelY)
-            AxisRangeCalculator.DrawTextLine(labelLine, textWidth, textHeight, CInt(labelX), CInt(labelY), 1, canvas)
+            AxisRangeCalculator.DrawText(labelLine, textWidth, textHeight, CInt(labelX), CInt(labelY), 1, canvas)
         Next tickIndex
     End Sub
     ''' <summary>
