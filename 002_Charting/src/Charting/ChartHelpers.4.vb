@@ -503,6 +503,27 @@ Partial Module ChartHelpers
 		
 	End Sub
 	
+	''' <summary>
+	''' The brush of a fill at the given alpha: gradients (BrushType 2) linear (GradientType 0) or around the
+	''' fill's shape (mode picks the shape's size, see CreateGradientBrush), other fills their solid color.
+	''' </summary>
+	Public Sub CreateFillBrush(ByVal alpha As Integer, ByVal mode As Integer, ByRef fill As ChartStructures.FillStructure, ByRef brush As System.Drawing.Brush)
+		If fill.BrushType = ChartStructures.BrushTypeEnum.LinearGradientBrush Then
+			If fill.GradientType = 0 Then
+				CreateFillBrushWithDepth(alpha, fill, brush)
+			Else
+				CreateGradientBrush(alpha, mode, fill, brush)
+			End If
+		Else
+			brush = New SolidBrush(Color.FromArgb(alpha, fill.SolidColor))
+		End If
+	End Sub
+
+	''' <summary>CreateFillBrush for a transparency in percent.</summary>
+	Public Sub CreateFillBrush(ByVal mode As Integer, ByRef fill As ChartStructures.FillStructure, ByVal transparency As Integer, ByRef brush As System.Drawing.Brush)
+		CreateFillBrush(AxisRangeCalculator.TransparencyToAlpha(transparency), mode, fill, brush)
+	End Sub
+
 	Public Sub ShowBorderBoxDialog(ByVal title As String, ByVal button As System.Windows.Forms.Button, ByRef borderBox As ChartStructures.BorderBoxPlotType, ByVal helpId As Integer)
 		
         Dim b As ChartStructures.BorderBoxPlotType
