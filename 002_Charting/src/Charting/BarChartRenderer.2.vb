@@ -433,7 +433,7 @@ Namespace Charting
                                 ' subgroup.
                                 UseSubG1 = Connect0Array(GrpNum - 1, SubGrpNum - 1).FillGrp(1)
                                 m = m + 1
-                                Call AxisGeometry.CopyPlotPoint(PlotArray(m), BarS.Meta.Rotated, Connect0Array(GrpNum - 1, SubGrpNum - 1).X, Connect0Array(GrpNum - 1, SubGrpNum - 1).Y(3), CoordinatesType)
+                                Call AxisGeometry.SetPoint(PlotArray(m), BarS.Meta.Rotated, Connect0Array(GrpNum - 1, SubGrpNum - 1).X, Connect0Array(GrpNum - 1, SubGrpNum - 1).Y(3), CoordinatesType)
                             End If
                         Next
                         ' A line needs at least two points. m is the last filled index, so m > 0
@@ -457,7 +457,7 @@ Namespace Charting
                                 ' With one factor, every between-groups line uses colour group 1.
                                 If BarS.NumFactors = 1 Then UseSubG11 = 1 Else UseSubG11 = Connect0Array(GrpNum - 1, SubGrpNum - 1).FillGrp(2)
                                 m = m + 1
-                                Call AxisGeometry.CopyPlotPoint(PlotArray(m), BarS.Meta.Rotated, Connect0Array(GrpNum - 1, SubGrpNum - 1).X, Connect0Array(GrpNum - 1, SubGrpNum - 1).Y(3), CoordinatesType2)
+                                Call AxisGeometry.SetPoint(PlotArray(m), BarS.Meta.Rotated, Connect0Array(GrpNum - 1, SubGrpNum - 1).X, Connect0Array(GrpNum - 1, SubGrpNum - 1).Y(3), CoordinatesType2)
                             End If
                         Next
                         If (m > 0) Then

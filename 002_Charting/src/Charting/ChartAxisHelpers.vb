@@ -208,6 +208,15 @@ Partial Module ChartAxisHelpers
 
     End Function
 
+    ''' <summary>
+    ''' Which parts of an axis show: the first flag when its line is active, the second when its line or its
+    ''' labels (Ref) are active.
+    ''' </summary>
+    Public Sub DoubleLineAxisAdj(ByVal lineActive As Integer, ByVal labelsActive As Integer, ByRef showLine As Integer, ByRef showLabels As Integer)
+        showLine = If(lineActive <> 0, 1, 0)
+        showLabels = If(lineActive <> 0 Or labelsActive <> 0, 1, 0)
+    End Sub
+
     Public Sub SetAxisVisibility(ByRef PlotType As ChartStructures.ScatterPlotType)
 
         ' Axis 3 takes ShowAxis 0 and 1, while axis 0 takes ShowAxis 3 and then 2. All five

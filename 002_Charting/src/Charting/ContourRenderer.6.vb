@@ -138,7 +138,7 @@ Partial Module ContourRenderer
                 ' Device coordinate = data value * Slope + Intercept. For example, 2 * 50 + 100 =
                 ' 200. CInt rounds half to even and throws OverflowException outside the Integer
                 ' range.
-                AxisGeometry.ForceInRange(TP(JJ - 1), False, CInt(XX), CInt(YY), XYMinMax)
+                AxisGeometry.SetPoint(TP(JJ - 1), False, CInt(XX), CInt(YY), XYMinMax)
             Next JJ
 
             ' A closed line gets its first point appended again so the drawn polyline returns to
@@ -149,7 +149,7 @@ Partial Module ContourRenderer
                 ReDim Preserve TP(0 To N)
                 XX = (Contour.ContourSettings.Items(II).XCoordP(1) * Contour.Meta.Slope(Contour.Meta.iX)) + Contour.Meta.Intercept(Contour.Meta.iX)
                 YY = (Contour.ContourSettings.Items(II).YCoordP(1) * Contour.Meta.Slope(Contour.Meta.iY)) + Contour.Meta.Intercept(Contour.Meta.iY)
-                AxisGeometry.ForceInRange(TP(N), False, CInt(XX), CInt(YY), XYMinMax)
+                AxisGeometry.SetPoint(TP(N), False, CInt(XX), CInt(YY), XYMinMax)
             End If
 
             ' Graph the contour lines on the graph
@@ -327,7 +327,7 @@ Partial Module ContourRenderer
                     For KK = 1 To Contour.ContourSettings.Items(JJ).NumCoords
                         XX = (Contour.ContourSettings.Items(JJ).XCoordP(KK) * Contour.Meta.Slope(Contour.Meta.iX)) + Contour.Meta.Intercept(Contour.Meta.iX)
                         YY = (Contour.ContourSettings.Items(JJ).YCoordP(KK) * Contour.Meta.Slope(Contour.Meta.iY)) + Contour.Meta.Intercept(Contour.Meta.iY)
-                        AxisGeometry.ForceInRange(TP(KK - 1), False, CInt(XX), CInt(YY), XYMinMax)
+                        AxisGeometry.SetPoint(TP(KK - 1), False, CInt(XX), CInt(YY), XYMinMax)
                     Next KK
 
                     If Contour.ContourSettings.Items(JJ).IsClosed Then
@@ -335,7 +335,7 @@ Partial Module ContourRenderer
                         ReDim Preserve TP(N)
                         XX = (Contour.ContourSettings.Items(JJ).XCoordP(1) * Contour.Meta.Slope(Contour.Meta.iX)) + Contour.Meta.Intercept(Contour.Meta.iX)
                         YY = (Contour.ContourSettings.Items(JJ).YCoordP(1) * Contour.Meta.Slope(Contour.Meta.iY)) + Contour.Meta.Intercept(Contour.Meta.iY)
-                        AxisGeometry.ForceInRange(TP(N), False, CInt(XX), CInt(YY), XYMinMax)
+                        AxisGeometry.SetPoint(TP(N), False, CInt(XX), CInt(YY), XYMinMax)
                     End If
 
                     ' The type array is sized after any closing point is added. GraphicsPath needs

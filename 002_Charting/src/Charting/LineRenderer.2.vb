@@ -249,17 +249,17 @@ Partial Module LineRenderer
 		Dim MinMax As XYMinMaxType
 		Select Case Inverted
 			Case False
-				AxisGeometry.CheckBounds(PointArray(0), Inverted, x1, y1, MinMax)
-				AxisGeometry.CheckBounds(PointArray(1), Inverted, x1, y2, MinMax)
-				AxisGeometry.CheckBounds(PointArray(2), Inverted, x2, y2, MinMax)
-				AxisGeometry.CheckBounds(PointArray(3), Inverted, x2, y1, MinMax)
-				AxisGeometry.CheckBounds(PointArray(4), Inverted, x1, y1, MinMax)
+				AxisGeometry.SetPoint(PointArray(0), Inverted, x1, y1, MinMax)
+				AxisGeometry.SetPoint(PointArray(1), Inverted, x1, y2, MinMax)
+				AxisGeometry.SetPoint(PointArray(2), Inverted, x2, y2, MinMax)
+				AxisGeometry.SetPoint(PointArray(3), Inverted, x2, y1, MinMax)
+				AxisGeometry.SetPoint(PointArray(4), Inverted, x1, y1, MinMax)
 			Case True
-				AxisGeometry.CheckBounds(PointArray(0), Inverted, x1, y1, MinMax)
-				AxisGeometry.CheckBounds(PointArray(1), Inverted, x1, y2, MinMax)
-				AxisGeometry.CheckBounds(PointArray(2), Inverted, x2, y2, MinMax)
-				AxisGeometry.CheckBounds(PointArray(3), Inverted, x2, y1, MinMax)
-				AxisGeometry.CheckBounds(PointArray(4), Inverted, x1, y1, MinMax)
+				AxisGeometry.SetPoint(PointArray(0), Inverted, x1, y1, MinMax)
+				AxisGeometry.SetPoint(PointArray(1), Inverted, x1, y2, MinMax)
+				AxisGeometry.SetPoint(PointArray(2), Inverted, x2, y2, MinMax)
+				AxisGeometry.SetPoint(PointArray(3), Inverted, x2, y1, MinMax)
+				AxisGeometry.SetPoint(PointArray(4), Inverted, x1, y1, MinMax)
 		End Select
 		LineGroupSegments(0, LineFormatSymbol, LineData, 4, PointArray, MinMax, MetaType, g)
 	End Sub
@@ -338,7 +338,7 @@ Partial Module LineRenderer
 			xnew = StartPoint.X + xdif + ((xdif * Q * cosangle) - ydif * negx * sinangle)
 			ynew = StartPoint.Y + (sign * ydif) + (xdif * Q * sinangle + ydif * negx * cosangle)
 			With PointArray(iData - 1)
-				AxisGeometry.CheckBounds(PointArray(iData - 1), False, CInt(xnew), CInt(ynew), MinMax)
+				AxisGeometry.SetPoint(PointArray(iData - 1), False, CInt(xnew), CInt(ynew), MinMax)
 			End With
 		Next
 	End Sub
