@@ -324,6 +324,22 @@ Partial Module LineRenderer
         Dim Line As LineGroupsStructure
         Dim LineAddEnds As LineAddEndsType
 
+        ''' <summary>
+        ''' First use: every part of the lines changes, the fill from the saved groups when the lines are drawn by
+        ''' group (multiType), else from the defaults; one black line with nothing added at its ends.
+        ''' </summary>
+        Friend Sub Initialize(ByVal multiType As Boolean)
+            Initialized = True
+            FillActive = True
+            TransparencyActive = True
+            WidthActive = True
+            StyleActive = True
+            ExtensionsActive = True
+            FillChangeType = If(multiType, _ObjectFillChangeAllType.Groups, _ObjectFillChangeAllType.Defaults)
+            Line.Initialize(If(multiType, _ObjectNumType.Group, _ObjectNumType.One), _LineDirection.Horizontal, 1, Color.Black)
+            LineAddEnds.Initialize(0)
+        End Sub
+
         Private Function ICloneable_Clone() As Object Implements System.ICloneable.Clone
             Return Clone()
         End Function
@@ -362,6 +378,23 @@ Partial Module LineRenderer
         Dim BorderTransparencyActive As Boolean
         Dim FillChangeType As _ObjectFillChangeAllType
         Dim Symbol As SymbolStructure
+
+        ''' <summary>
+        ''' First use: every part of the symbols changes, the fill from the saved groups when there are groups to
+        ''' update (updateSymbols), else from the defaults; a black symbol.
+        ''' </summary>
+        Friend Sub Initialize(ByVal updateSymbols As Boolean)
+            Initialized = True
+            SymbolShapeActive = True
+            SymbolFillActive = True
+            SymbolTransparencyActive = True
+            SymbolSizeActive = True
+            BorderWidthActive = True
+            BorderColorActive = True
+            BorderTransparencyActive = True
+            FillChangeType = If(updateSymbols, _ObjectFillChangeAllType.Groups, _ObjectFillChangeAllType.Defaults)
+            Symbol.Initialize(-3, Color.Black)
+        End Sub
 
 
         Private Function ICloneable_Clone() As Object Implements System.ICloneable.Clone
@@ -480,5 +513,18 @@ Partial Module LineRenderer
         End With
     End Sub
 
+End Module
+
+Partial Module ReportSettings
+    ''' <summary>The "change all" choices last made for the lines, the 3-D lines and the fills of a chart.</summary>
+    Friend DefaultLineSettings As LineRenderer.LineChangeAllStructure
+    Friend DefaultLine3DSettings As LineRenderer.LineChangeAllStructure
+    Friend FillChangeAll As LineRenderer.FillChangeAllStructure
+End Module
+
+Partial Module Tolerances
+    ''' <summary>The "change all" choices last made for the symbols and the 3-D symbols of a chart.</summary>
+    Friend SymbolChangeAll As LineRenderer.SymbolChangeAllStructure
+    Friend Symbol3DChangeAll As LineRenderer.SymbolChangeAllStructure
 End Module
 End Namespace
