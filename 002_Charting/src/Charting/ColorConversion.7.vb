@@ -373,6 +373,16 @@ Partial Module ColorConversion
         DpiScaler.WriteSetting(DpiScaler.ConfigScope.Standard, section, key, gradient.Serialize, True)
     End Sub
 
+    ''' <summary>A linear gradient fill of the given gradient (for drawing a gradient choice on a button).</summary>
+    Public Function ToFillStructure(ByVal gradient As ChartStructures.GradientStructure) As ChartStructures.FillStructure
+        Dim fill As ChartStructures.FillStructure
+        fill.Initialize(Color.White)
+        fill.BrushType = ChartStructures.BrushTypeEnum.LinearGradientBrush
+        fill.GradientType = 0
+        fill.Gradient = CType(gradient.Clone, ChartStructures.GradientStructure)
+        Return fill
+    End Function
+
     ''' <summary>Stores one line under section/key in its serialized form.</summary>
     Public Sub SaveLine(ByVal section As String, ByVal key As String, ByVal line As ChartStructures.LineStructure)
         DpiScaler.WriteSetting(DpiScaler.ConfigScope.Standard, section, key, line.Serialize, True)

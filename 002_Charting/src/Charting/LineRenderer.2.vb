@@ -294,7 +294,7 @@ Partial Module LineRenderer
 		bigRect = New System.Drawing.RectangleF(x1, bottom, myfill.Bounds.Width, myfill.Bounds.Height)
 		If LineData.Style.Width > 0 Then
 			Using pen As System.Drawing.Pen = New System.Drawing.Pen(interiorbrush, LineData.Style.Width)
-				ChartHelpers.ApplyPenPattern(LineData.Style.Pattern.PatternChoice, pen)
+				ChartHelpers.ApplyDashPattern(LineData.Style.Pattern.PatternChoice, pen)
 				g.DrawEllipse(pen, bigRect)
 			End Using
 		End If
