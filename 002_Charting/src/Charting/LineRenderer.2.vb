@@ -560,5 +560,56 @@ Partial Module LineRenderer
 			DrawConnector(_LineDirection.Vertical, x1, y1, x2, y2, LineData, FillData, MetaType, g)
 		End If
 	End Sub
+
+	''' <summary>Draws lines through points(0) to points(lastIndex) with the pen.</summary>
+	Friend Sub DrawPolyline(ByVal lastIndex As Integer, ByVal points() As System.Drawing.Point, ByVal linePen As System.Drawing.Pen, ByRef g As System.Drawing.Graphics)
+		If lastIndex < 1 Then Exit Sub
+		Dim path(lastIndex) As System.Drawing.Point
+		Array.Copy(points, path, lastIndex + 1)
+		g.DrawLines(linePen, path)
+	End Sub
+
+	''' <summary>DrawPolyline clipped to the plot area: each piece inside the axes is drawn.</summary>
+	Friend Sub DrawMetaPolyline(ByVal lastIndex As Integer, ByVal points() As System.Drawing.Point, ByVal linePen As System.Drawing.Pen, ByVal MetaType As MetaType, ByRef g As System.Drawing.Graphics)
+		Dim pieces As ContourSet
+		ClipPolygonToAxes(lastIndex, points, MetaType, pieces)
+		For piece As Integer = 1 To pieces.ContourCount
+			DrawPolyline(pieces.Contours(piece).LastIndex, pieces.Contours(piece).Points, linePen, g)
+		Next piece
+	End Sub
+
+	''' <summary>
+	''' Draws points(firstIndex) to points(lastIndex) in a line format, its fill spread over the points' bounds.
+	''' </summary>
+	Friend Sub DrawPolyline(ByVal firstIndex As Integer, ByVal LineData As LineStructure, ByVal lastIndex As Integer, ByVal points() As System.Drawing.Point, ByVal Bounds As XYMinMaxType, ByRef g As System.Drawing.Graphics)
+		If lastIndex - firstIndex < 1 Then Exit Sub
+		Dim linePen As System.Drawing.Pen = PolylinePen(LineData, Bounds)
+		Dim path(lastIndex - firstIndex) As System.Drawing.Point
+		Array.Copy(points, firstIndex, path, 0, lastIndex - firstIndex + 1)
+		g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+		DrawPolyline(lastIndex - firstIndex, path, linePen, g)
+		linePen.Dispose()
+	End Sub
+
+	''' <summary>The same, clipped to the plot area.</summary>
+	Friend Sub DrawPolyline(ByVal firstIndex As Integer, ByVal LineData As LineStructure, ByVal lastIndex As Integer, ByVal points() As System.Drawing.Point, ByVal Bounds As XYMinMaxType, ByVal MetaType As MetaType, ByRef g As System.Drawing.Graphics)
+		If lastIndex - firstIndex < 1 Then Exit Sub
+		Dim linePen As System.Drawing.Pen = PolylinePen(LineData, Bounds)
+		Dim path(lastIndex - firstIndex) As System.Drawing.Point
+		Array.Copy(points, firstIndex, path, 0, lastIndex - firstIndex + 1)
+		g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+		DrawMetaPolyline(lastIndex - firstIndex, path, linePen, MetaType, g)
+		linePen.Dispose()
+	End Sub
+
+	''' <summary>The pen of a line format whose fill spans the box of the given bounds.</summary>
+	Private Function PolylinePen(ByVal LineData As LineStructure, ByVal Bounds As XYMinMaxType) As System.Drawing.Pen
+		Dim box As LinePointsStructure
+		box.BX1 = Bounds.XMin : box.BY1 = Bounds.YMin : box.BX2 = Bounds.XMax : box.BY2 = Bounds.YMax
+		box.X1 = box.BX1 : box.Y1 = box.BY1 : box.X2 = box.BX2 : box.Y2 = box.BY2
+		Dim linePen As New System.Drawing.Pen(System.Drawing.Color.Black, 1)
+		DrawStyledLine(5, LineData, box, linePen)
+		Return linePen
+	End Function
 End Module
 End Namespace
