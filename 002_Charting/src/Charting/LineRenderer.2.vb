@@ -76,7 +76,7 @@ Partial Module LineRenderer
 
 		Dim bmp As System.Drawing.Bitmap
 		bmp = New System.Drawing.Bitmap(CInt(PicScaleWidth), CInt(PicScaleHeight))
-		linet = LineMini(LineData)
+		linet = GetLineFormat(LineData)
 		Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(bmp)
 			g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
 			With lpoints
@@ -365,7 +365,7 @@ Partial Module LineRenderer
 			Dim MinMaxTemp As XYMinMaxType
 			ComputeEllipsePoints(StartPoint, EndPoint, NumberPoints, PointArray, MinMaxTemp)
 			' NumberPoints - 1, here 199, is the highest index of PointArray.
-			LineSegments(0, LineData, NumberPoints - 1, PointArray, MinMaxTemp, MetaType, g)
+			DrawPolyline(0, LineData, NumberPoints - 1, PointArray, MinMaxTemp, MetaType, g)
 		End If
 
 
