@@ -2523,7 +2523,7 @@ Partial Module ChartAxisHelpers
 
         ' Title1(2) must be set before the assignments below, which all take it as it stands at
         ' that point.
-        PlotType.Labs.Title1(2).Color = ReportSettings.L_COLOR_TEXT_AXES(0)
+        PlotType.Labs.Title1(2).Color = ColorTranslator.ToOle(ReportSettings.L_COLOR_TEXT_AXES(0))
         PlotType.Labs.Title1(2).Font = ReportSettings.PlotFontDefaults
 
         PlotType.Labs.Title2(2) = PlotType.Labs.Title1(2)

@@ -467,7 +467,7 @@ Partial Module ChartHelpers
 
             For clr_1 = 1 To ReportSettings.ThemeColors.LineColorCount
 
-                fill_1 = ReportSettings.LineFillStyles.LineColors(1).Clone
+                fill_1 = Tolerances.FillLists.Fills(1).Clone
 
                 fill_1.SolidColor = Color.FromArgb(ReportSettings.ThemeColors.LineColors(clr_1))
                 fill_1.BrushType = 1
@@ -475,14 +475,14 @@ Partial Module ChartHelpers
 
             Next
             For clr_2 = 1 To ReportSettings.ThemeColors.LineColorCount2
-                fill_2 = ReportSettings.LineFillStyles.LineColors(1).Clone
+                fill_2 = Tolerances.FillLists.Fills(1).Clone
 
                 fill_2.SolidColor = Color.FromArgb(ReportSettings.ThemeColors.LineColors2(clr_2))
                 fill_2.BrushType = 1
                 Call RenderFillPreview(0, btn_wdt, btn_hgt, Color.LightGray, fill_2, .DDWT.B(clr_2 + ReportSettings.ThemeColors.LineColorCount).Image)
             Next
             For clr_3 = 1 To ReportSettings.ThemeColors.LineColorCount3
-                fill_3 = ReportSettings.LineFillStyles.LineColors(1).Clone
+                fill_3 = Tolerances.FillLists.Fills(1).Clone
 
                 fill_3.SolidColor = Color.FromArgb(ReportSettings.ThemeColors.LineColors3(clr_3))
                 fill_3.BrushType = 1

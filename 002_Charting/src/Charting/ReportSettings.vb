@@ -117,9 +117,9 @@ Module ReportSettings
         Public LineColorCount As Integer
         Public LineColorCount2 As Integer
         Public LineColorCount3 As Integer
-        Public LineColors() As System.Drawing.Color
-        Public LineColors2() As System.Drawing.Color
-        Public LineColors3() As System.Drawing.Color
+        Public LineColors() As Integer
+        Public LineColors2() As Integer
+        Public LineColors3() As Integer
         Public SystemColor As System.Drawing.Color
         Public VariableFntValues() As Double
     End Class
