@@ -100,6 +100,13 @@ Module ReportSettings
         Public outputTemplate As String
         Public StartupPath As String
         Public templateDir As String
+        ' AppendMode 1 appends each run to the output; ClearState 1 clears it once, then 2.
+        Public AppendMode As Integer
+        Public ClearState As Integer
+        ' The title count and heading of the selection's own report at a Level above 0.
+        Public Level As Integer
+        Public TitleCount As Integer
+        Public Heading As String
     End Class
 
     ''' <summary>The colors of the program's forms, lines and tables.</summary>
@@ -329,7 +336,7 @@ Module ReportSettings
     Public LineSeparator As String = ChrW(&HE014)
     Public ListDelimiter As String = ChrW(&HE015)
     Public ListSeparator As String = ChrW(&HE016)
-    Public MainPanelForms() As Integer
+    Public MainPanelForms() As BRAVATRO.PanelFrm
     Public MAX_GROUP_SIZE As Integer
     Public MaxGroups As Integer
     Public MaxItems As Integer
@@ -375,8 +382,8 @@ Module ReportSettings
     Public PageLimit As Integer
     Public PageLineMax As Integer
     Public PageOrientation As Integer
-    Public PanelForms() As Integer
-    Public Panels() As Integer
+    Public PanelForms() As BRAVATRO.PanelFrm
+    Public Panels() As BRAVATRO.PanelFrm
     Public PanelState As Integer
     Public ParmDelimiter As String = ChrW(&HE018)
     Public ParseMode As Integer
