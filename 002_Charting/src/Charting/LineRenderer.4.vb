@@ -90,17 +90,17 @@ Namespace Charting
             ' Select above.
             Select Case fitType
                 Case 52
-                    DrawStyledLine(BRAVATRO.Enums._LineDirection.Diagonal, x1Pixel, y1Pixel, x2Pixel, y2Pixel, groupIndex, plot.DemingRegLine.Line, plot.Symbols, gr)
+                    DrawPlotLine(BRAVATRO.Enums._LineDirection.Diagonal, x1Pixel, y1Pixel, x2Pixel, y2Pixel, groupIndex, plot.DemingRegLine.Line, plot.Symbols, gr)
                 Case 28
-                    DrawStyledLine(BRAVATRO.Enums._LineDirection.Diagonal, x1Pixel, y1Pixel, x2Pixel, y2Pixel, groupIndex, plot.RegLine.Line, plot.Symbols, gr)
+                    DrawPlotLine(BRAVATRO.Enums._LineDirection.Diagonal, x1Pixel, y1Pixel, x2Pixel, y2Pixel, groupIndex, plot.RegLine.Line, plot.Symbols, gr)
                 Case 31
-                    DrawStyledLine(BRAVATRO.Enums._LineDirection.Diagonal, x1Pixel, y1Pixel, x2Pixel, y2Pixel, groupIndex, plot.LinRegXY.Line, plot.Symbols, gr)
+                    DrawPlotLine(BRAVATRO.Enums._LineDirection.Diagonal, x1Pixel, y1Pixel, x2Pixel, y2Pixel, groupIndex, plot.LinRegXY.Line, plot.Symbols, gr)
                 Case 32
-                    DrawStyledLine(BRAVATRO.Enums._LineDirection.Diagonal, x1Pixel, y1Pixel, x2Pixel, y2Pixel, groupIndex, plot.OrthReg.Line, plot.Symbols, gr)
+                    DrawPlotLine(BRAVATRO.Enums._LineDirection.Diagonal, x1Pixel, y1Pixel, x2Pixel, y2Pixel, groupIndex, plot.OrthReg.Line, plot.Symbols, gr)
                 Case 29
-                    DrawStyledLine(BRAVATRO.Enums._LineDirection.Diagonal, x1Pixel, y1Pixel, x2Pixel, y2Pixel, groupIndex, plot.RobRegM.Line, plot.Symbols, gr)
+                    DrawPlotLine(BRAVATRO.Enums._LineDirection.Diagonal, x1Pixel, y1Pixel, x2Pixel, y2Pixel, groupIndex, plot.RobRegM.Line, plot.Symbols, gr)
                 Case 30
-                    DrawStyledLine(BRAVATRO.Enums._LineDirection.Diagonal, x1Pixel, y1Pixel, x2Pixel, y2Pixel, groupIndex, plot.RobRegQ.Line, plot.Symbols, gr)
+                    DrawPlotLine(BRAVATRO.Enums._LineDirection.Diagonal, x1Pixel, y1Pixel, x2Pixel, y2Pixel, groupIndex, plot.RobRegQ.Line, plot.Symbols, gr)
             End Select
         End Sub
 

@@ -433,6 +433,24 @@ Partial Module LineRenderer
         GetLineFormat = result
     End Function
 
+    ''' <summary>The line format of group groupIndex of the line groups (see the overload without a group).</summary>
+    Friend Function GetLineFormat(ByVal groupIndex As Integer, ByVal lineGroups As ChartStructures.LineGroupsStructure) As ChartStructures.LineStructure
+        lineGroups.Grp = groupIndex
+        Return GetLineFormat(lineGroups)
+    End Function
+
+    ''' <summary>The line format of group groupIndex, its fill from fillSource (see the overload without a group).</summary>
+    Friend Function GetLineFormat(ByVal groupIndex As Integer, ByVal lineGroups As ChartStructures.LineGroupsStructure, ByVal fillSource As ChartStructures.LineGroupsStructure) As ChartStructures.LineStructure
+        lineGroups.Grp = groupIndex
+        Return GetLineFormat(lineGroups, fillSource)
+    End Function
+
+    ''' <summary>The line format of group groupIndex, its fill from fillSource and groupFillSource (see the overload without a group).</summary>
+    Friend Function GetLineFormat(ByVal groupIndex As Integer, ByVal lineGroups As ChartStructures.LineGroupsStructure, ByVal fillSource As ChartStructures.LineGroupsStructure, ByVal groupFillSource As ChartStructures.LineGroupsStructure) As ChartStructures.LineStructure
+        lineGroups.Grp = groupIndex
+        Return GetLineFormat(lineGroups, fillSource, groupFillSource)
+    End Function
+
     ''' <summary>
     ''' copy or insert original object to grouping array and fill array
     ''' </summary>

@@ -218,6 +218,12 @@ Partial Module LineRenderer
 
     End Function
 
+    ''' <summary>The symbol of group groupIndex of the symbol groups (see the overload without a group).</summary>
+    Friend Function GetCurrentSymbol(ByVal groupIndex As Integer, ByVal symbolGroups As SymbolGroupsStructure) As SymbolStructure
+        symbolGroups.Grp = groupIndex
+        Return GetCurrentSymbol(symbolGroups)
+    End Function
+
     Friend Function ToFillGroups(ByVal symbolGroups As SymbolGroupsStructure) As FillGroupsStructure
 
         Dim fillGroups As FillGroupsStructure
