@@ -559,7 +559,7 @@ Partial Module LineRenderer
             points.BX2 = button.Width
             points.BY2 = button.Height
             '* get pen
-            Call DrawStyledLine(0, GetPreviewLine(lineGroups), points, linePen)
+            Call DrawStyledLine(0, GetLineFormat(lineGroups), points, linePen)
             '* create temp picture
             preview = New Bitmap(button.Width - 2, button.Height - 2)
             '* create graphics from picture

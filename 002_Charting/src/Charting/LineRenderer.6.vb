@@ -161,7 +161,7 @@ Partial Module LineRenderer
 			' least that many entries. Grp is left at the last level when the loop ends.
 			For i = 1 To Tolerances.CurveColorGroupNumLevels
 				vSymbolGroups.Grp = i
-				Call AxisRangeCalculator.DrawSymbolImage(3, GetActiveSymbol(vSymbolGroups), SymbolButton(i).Image)
+				Call AxisRangeCalculator.DrawSymbolImage(3, GetCurrentSymbol(vSymbolGroups), SymbolButton(i).Image)
 			Next i
 		End If
 		SymbolFrm.Dispose()
@@ -195,7 +195,7 @@ Partial Module LineRenderer
             Call ApplySymbolChangeAll(vSymbolGroups, Tolerances.Symbol3DChangeAll, SymbolFrm._fillGroups)
             For i = 1 To Tolerances.CurveColorGroupNumLevels
                 vSymbolGroups.Grp = i
-                Call AxisRangeCalculator.DrawSymbolImage(3, GetActiveSymbol(vSymbolGroups), SymbolButton(i).Image)
+                Call AxisRangeCalculator.DrawSymbolImage(3, GetCurrentSymbol(vSymbolGroups), SymbolButton(i).Image)
             Next i
         End If
         SymbolFrm.Dispose()
@@ -303,7 +303,7 @@ Partial Module LineRenderer
             vSymbolGroups.Group(vSymbolGroups.Grp) = CType(SymbolFrm._symbolSettings.Clone, SymbolStructure)
             ' Only this single button's image is rebuilt. The other groups keep their current
             ' images.
-            Call AxisRangeCalculator.DrawSymbolImage(3, GetActiveSymbol(vSymbolGroups), SymbolButton.Image)
+            Call AxisRangeCalculator.DrawSymbolImage(3, GetCurrentSymbol(vSymbolGroups), SymbolButton.Image)
         Else
             vSymbolGroups = CType(TempVars.Clone, SymbolGroupsStructure)
         End If

@@ -31,7 +31,7 @@ Partial Module LineRenderer
             ' The edit must be written back before the preview is drawn, so the button image shows
             ' the new symbol.
             symbolGroups.Group(symbolGroups.Grp) = symbolForm._symbolSettings.Clone
-            AxisRangeCalculator.DrawSymbolImage(3, GetPreviewSymbol(symbolGroups), symbolButton.Image)
+            AxisRangeCalculator.DrawSymbolImage(3, GetCurrentSymbol(symbolGroups), symbolButton.Image)
         Else
             symbolGroups = originalGroups.Clone
         End If
@@ -59,7 +59,7 @@ Partial Module LineRenderer
         ' The DialogResult is ignored here as well; _loadingFlag alone decides commit or restore.
         If symbolForm._loadingFlag = False Then
             symbolGroups.Group(symbolGroups.Grp) = symbolForm._symbolSettings.Clone
-            AxisRangeCalculator.DrawSymbolImage(3, GetPreviewSymbol(symbolGroups), symbolButton.Image)
+            AxisRangeCalculator.DrawSymbolImage(3, GetCurrentSymbol(symbolGroups), symbolButton.Image)
         Else
             symbolGroups = originalGroups.Clone
         End If
