@@ -103,6 +103,16 @@ Partial Module ChartHelpers
     End Sub
 
 
+    ''' <summary>
+    ''' The automatic ticks of an axis from its data range (InMin to InMax): base-10 nice numbers aiming at six
+    ''' ticks unless TargetTicks is set, through ComputeAxisScale. Data 3..47 gives ticks 0, 10, ..., 50.
+    ''' </summary>
+    Public Sub DoMeta(ByRef meta As ChartStructures.MetaRefNumbersType)
+        If meta.Base <= 1 Then meta.Base = 10
+        If meta.TargetTicks < 2 Then meta.TargetTicks = 6
+        ComputeAxisScale(meta)
+    End Sub
+
     Public Sub ApplyLegendGroupStyle(ByVal style As Integer, ByVal index As Integer, ByRef group As ChartStructures.LegendGroupType)
         ' Styles outside 1–4 leave the group unchanged.
         Select Case style

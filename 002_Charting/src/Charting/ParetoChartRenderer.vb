@@ -170,7 +170,7 @@ Friend Module ParetoChartRenderer
                 ReDim spareRows2(source.SPL.NumRows)
                 ReDim origGroups(source.SPL.NumRows)
                 maxValue = 0.0#
-                CodeParser.ParseValue(chart.OtherValue, parsedOther)
+                CodeParser.NumberTest(chart.OtherValue, parsedOther)
                 otherSum = 0.0#
                 otherCount = 0
                 otherBar = 0
