@@ -2262,7 +2262,7 @@ Partial Module ChartAxisHelpers
                 .Y2 = BY2
             End With
 
-            GeometryUtil.DoBrushStructureLine(LineType, GrpStruct, TempLine, ThePen, KeyGrp)
+            LineRenderer.DrawStyledLine(LineType, LineRenderer.GetLineFormat(KeyGrp, GrpStruct), TempLine, ThePen)
 
             ' The anti-alias mode stays set on the caller's Graphics after return.
             g.SmoothingMode = SmoothingMode.AntiAlias
@@ -2313,7 +2313,7 @@ Partial Module ChartAxisHelpers
                 .BX1 = BX1 : .BY1 = BY1 : .BX2 = BX2 : .BY2 = BY2
                 .X1 = BX1 : .X2 = BX2 : .Y1 = BY1 : .Y2 = BY2
             End With
-            GeometryUtil.DoBrushLine(LineType, GrpStruct, TempLine, ThePen)
+            LineRenderer.DrawStyledLine(LineType, LineRenderer.GetLineFormat(GrpStruct), TempLine, ThePen)
             g.SmoothingMode = SmoothingMode.AntiAlias
             g.DrawLine(ThePen, BX1, BY1, BX2, BY2)
         End If
@@ -2378,7 +2378,7 @@ Partial Module ChartAxisHelpers
                 .Y2 = BY2
             End With
 
-            GeometryUtil.DoBrushStructureLine(Width, GrpStruct, TempLine, ThePen, KeyGrp)
+            LineRenderer.DrawStyledLine(Width, LineRenderer.GetLineFormat(KeyGrp, GrpStruct), TempLine, ThePen)
             g.SmoothingMode = SmoothingMode.AntiAlias
             g.DrawLine(ThePen, BX1, BY1, BX2, BY2)
 
@@ -2442,7 +2442,7 @@ Partial Module ChartAxisHelpers
                 .Y2 = BY2
             End With
 
-            GeometryUtil.DoBrushLine(Width, GrpStruct, TempLine, ThePen)
+            LineRenderer.DrawStyledLine(Width, LineRenderer.GetLineFormat(GrpStruct), TempLine, ThePen)
             g.SmoothingMode = SmoothingMode.AntiAlias
             g.DrawLine(ThePen, BX1, BY1, BX2, BY2)
 
@@ -2505,7 +2505,7 @@ Partial Module ChartAxisHelpers
             .Y2 = BY2
         End With
 
-        GeometryUtil.DoBrushStructureLine(Width, GrpStruct, TempLine, ThePen, KeyGrp)
+        LineRenderer.DrawStyledLine(Width, LineRenderer.GetLineFormat(KeyGrp, GrpStruct), TempLine, ThePen)
         g.SmoothingMode = SmoothingMode.AntiAlias
         g.DrawLine(ThePen, BX1, BY1,
                     BX2, BY2)

@@ -204,7 +204,7 @@ Partial Module ChartHelpers
             LinePoints.BY2 = CInt(frmButton.Height)
             ' This variant lays out with SymbolGroups as well; both overloads then draw the same
             ' straight line with pen P.
-            GeometryUtil.LayoutSymbolLine(0, NewLineGroups, LinePoints, P, SymbolGroups)
+            LineRenderer.DrawStyledLine(0, LineRenderer.GetLineFormat(NewLineGroups, SymbolGroups), LinePoints, P)
             ' The bitmap is two pixels smaller than the button in each direction.
             Bmp = New Bitmap(frmButton.Width - 2, frmButton.Height - 2)
             g = Graphics.FromImage(Bmp)
@@ -240,7 +240,7 @@ Partial Module ChartHelpers
             LinePoints.BX2 = CInt(frmButton.Width)
             LinePoints.BY2 = CInt(frmButton.Height)
             ' This overload draws NewLineGroups as passed, without picking a preset.
-            GeometryUtil.LayoutLine(0, NewLineGroups, LinePoints, P)
+            LineRenderer.DrawStyledLine(0, LineRenderer.GetLineFormat(NewLineGroups), LinePoints, P)
             Bmp = New Bitmap(frmButton.Width - 2, frmButton.Height - 2)
             g = Graphics.FromImage(Bmp)
             With g

@@ -401,7 +401,7 @@ Partial Module ChartHelpers
                 pts.Y1 = pst_lm_t
                 pts.Y2 = pby_lm_t
 
-                Call GeometryUtil.ApplySymbolStyle(1, lineGroups, pts, sym_pen, symbolGroups)
+                Call LineRenderer.DrawStyledLine(1, LineRenderer.GetLineFormat(lineGroups, symbolGroups), pts, sym_pen)
 
                 .DrawLine(sym_pen, plt_lm_t, pst_lm_t, plt_lm_t, pby_lm_t)
 
@@ -411,7 +411,7 @@ Partial Module ChartHelpers
                 pts.Y1 = pst_lm_t
                 pts.Y2 = pst_lm_t
 
-                Call GeometryUtil.ApplySymbolStyle(0, lineGroups, pts, sym_pen, symbolGroups)
+                Call LineRenderer.DrawStyledLine(0, LineRenderer.GetLineFormat(lineGroups, symbolGroups), pts, sym_pen)
 
                 .DrawLine(sym_pen, plt_lm_t, pst_lm_t, pre_lm_t, pst_lm_t)
 
@@ -429,7 +429,7 @@ Partial Module ChartHelpers
                 pts.Y1 = pst_lm_t
                 pts.Y2 = pby_lm_t
 
-                Call GeometryUtil.ApplySymbolStyle(2, lineGroups, pts, sym_pen, symbolGroups)
+                Call LineRenderer.DrawStyledLine(2, LineRenderer.GetLineFormat(lineGroups, symbolGroups), pts, sym_pen)
 
                 .DrawLine(sym_pen, plt_lm_t, pst_lm_t, pre_lm_t, pby_lm_t)
 
