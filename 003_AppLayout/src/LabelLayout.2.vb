@@ -46,7 +46,7 @@ Partial Module LabelLayout
         Array.Clear(j, 0, j.Length)
     End Sub
 
-    Public Sub CopyPanelValues(ByRef d() As SharedTypes.PanelObjType, ByRef e%, ByRef g As PASS_15.SpreadsheetFrm, ByVal i%)
+    Public Sub CopyPanelValues(ByRef d() As SharedTypes.PanelObjType, ByRef e%, ByRef g As System.Windows.Forms.Form, ByVal i%)
         ' Copies D to V for all objects
         Dim j%, k%, m$
         ' An error on one object does not stop copying the rest.

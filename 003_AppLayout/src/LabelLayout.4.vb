@@ -10,7 +10,7 @@ Partial Module LabelLayout
 	''' Each item's V(0) goes to the control with the same index, 1 to count, chosen by Type.
 	''' IsFilling stays True throughout.
 	''' </summary>
-	Public Sub UpdatePanelControls(ByRef items() As SharedTypes.PanelObjType, ByRef count As Integer, ByRef panel As PASS_15.PanelFrm)
+	Public Sub UpdatePanelControls(ByRef items() As SharedTypes.PanelObjType, ByRef count As Integer, ByRef panel As BRAVATRO.PanelFrm)
 		Dim tabNo, itemNo, otherTab As Integer
 		With panel
 			.IsFilling = True
@@ -362,7 +362,7 @@ Partial Module LabelLayout
 #End Region
 
 #Region "Set Objects"
-	Sub SetRowState(ByVal index As Integer, ByRef item As SharedTypes.PanelObjType, ByRef panel As PASS_15.PanelFrm)
+	Sub SetRowState(ByVal index As Integer, ByRef item As SharedTypes.PanelObjType, ByRef panel As BRAVATRO.PanelFrm)
 		'Sets the TrialDisable flag and enables or disables the row's controls
 
 		With panel
@@ -426,6 +426,6 @@ Partial Module LabelLayout
 		End Select
 	End Function
 
-	Public Sub NoOpUpdate(ByRef code As Integer, ByRef firstName As String, ByRef secondName As String, ByRef panel As PASS_15.PanelFrm)
+	Public Sub NoOpUpdate(ByRef code As Integer, ByRef firstName As String, ByRef secondName As String, ByRef panel As BRAVATRO.PanelFrm)
 	End Sub
 End Module

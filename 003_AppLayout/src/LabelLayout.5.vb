@@ -236,7 +236,7 @@ Partial Module LabelLayout
 	
 	Public Sub ColorizeFields(ByVal target As PanelTarget, ByVal panelIndex As Integer)
 		Dim vIdx, hIdx As Integer
-		Dim form As PASS_15.PanelFrm
+		Dim form As BRAVATRO.PanelFrm
 		form = SharedState.PanelForms(panelIndex)
 		Select Case target
 			' Off checks every input field type, while On checks only types 43, 44, 81 and 82.

@@ -360,7 +360,7 @@ Partial Module LabelLayout
     ''' </summary>
     Public Sub ApplyFileLabels(ByVal fileCount As Integer, ByVal files() As String, ByVal panelIndex As Integer)
         Dim itemIdx, hiddenIdx As Integer
-        Dim form As PASS_15.PanelFrm = SharedState.PanelForms(panelIndex)
+        Dim form As BRAVATRO.PanelFrm = SharedState.PanelForms(panelIndex)
         For itemIdx = 1 To fileCount
             form.FileItems(itemIdx).Text = FormatFileLabel(files(itemIdx), panelIndex)
             form.FileItems(itemIdx).ToolTipText = files(itemIdx)

@@ -143,7 +143,7 @@ Friend Module ScriptRunner
     End Sub
 
     ' Parses the script of the current procedure into steps
-    Public Sub ParseScript(ByRef form As PASS_15.PanelFrm, ByRef scheme As SharedTypes.ColorSchemeType)
+    Public Sub ParseScript(ByRef form As BRAVATRO.PanelFrm, ByRef scheme As SharedTypes.ColorSchemeType)
         Dim tokens() As String
         Dim token As String
         Dim condIndex As Integer
@@ -373,7 +373,7 @@ Friend Module ScriptRunner
     End Sub
 
     ' Executes the script from the current step until a field receives focus or the script halts
-    Public Sub RunPanelScript(ByRef mode As Integer, ByRef scheme As SharedTypes.ColorSchemeType, ByRef objs() As SharedTypes.PanelObjType, ByRef form As PASS_15.PanelFrm)
+    Public Sub RunPanelScript(ByRef mode As Integer, ByRef scheme As SharedTypes.ColorSchemeType, ByRef objs() As SharedTypes.PanelObjType, ByRef form As BRAVATRO.PanelFrm)
         scheme.Halted = 0
         If mode = 2 Then
             ' Going back: LastStep on the current step holds the focus step shown before it, and
@@ -478,7 +478,7 @@ Friend Module ScriptRunner
     End Sub
 
     ' Sets the back colors of a field and its label, returning the previous colors
-    Public Sub SwapColors(ByRef ctrlIndex As Integer, ByRef newBackColor As Color, ByRef oldBackColor As Color, ByRef newLabelColor As Color, ByRef oldLabelColor As Color, ByRef objs() As SharedTypes.PanelObjType, ByRef form As PASS_15.PanelFrm)
+    Public Sub SwapColors(ByRef ctrlIndex As Integer, ByRef newBackColor As Color, ByRef oldBackColor As Color, ByRef newLabelColor As Color, ByRef oldLabelColor As Color, ByRef objs() As SharedTypes.PanelObjType, ByRef form As BRAVATRO.PanelFrm)
         Dim emptyColor As Color
         ' Errors from control access, such as no control at this index in an array, are skipped,
         ' and the remaining statements still run.
@@ -557,7 +557,7 @@ Friend Module ScriptRunner
     End Sub
 
     ' Brings the field's tab to the front and gives the field the focus
-    Public Sub FocusControl(ByRef ctrlIndex As Integer, ByRef objs() As SharedTypes.PanelObjType, ByRef form As PASS_15.PanelFrm)
+    Public Sub FocusControl(ByRef ctrlIndex As Integer, ByRef objs() As SharedTypes.PanelObjType, ByRef form As BRAVATRO.PanelFrm)
         With form
             ' Page is zero-based, while ActiveTabIndex and the TabButton1 index are one-based.
             ' Raising the tab button's MouseDown as a left click switches to the field's tab

@@ -1,0 +1,83 @@
+Namespace BRAVATRO
+''' <summary>
+''' What AppLayout's panel code (LabelLayout) uses on a procedure panel besides the controls the
+''' panel makes: the item record behind each field, the fill state, the results view, the two
+''' multi-value buttons beside a value box, and the recent-file entries.
+''' </summary>
+Partial Public Class PanelFrm
+
+    ''' <summary>The item record (AppLayout's SharedTypes.PanelObjType) of each field, 1 to NumFields.</summary>
+    Public Field() As Object
+    ''' <summary>True while LabelLayout.UpdatePanelControls writes the item values into the controls.</summary>
+    Public IsFilling As Boolean
+    ''' <summary>Set when an item of the panel shows results (type 48); OutputIndex is that item.</summary>
+    Public ShowResults As Boolean
+    Public OutputIndex As Integer
+    ''' <summary>True while the row being set is disabled in the trial.</summary>
+    Public TrialDisabled As Boolean
+    ''' <summary>The two multi-value buttons beside the value box of each field, 1 to NumFields.</summary>
+    Public ButtonMV1() As Button
+    Public ButtonMV2() As Button
+
+    Private _resultsView As ResultsViewer
+    Private _fileItems() As ToolStripMenuItem
+    Private _recentSeparator As ToolStripSeparator
+
+    ''' <summary>The panel has been shown (its Shown event set IsInitialized).</summary>
+    Public ReadOnly Property IsStarted As Boolean
+        Get
+            Return IsInitialized
+        End Get
+    End Property
+
+    ''' <summary>The document view of the results that a results item names.</summary>
+    Public ReadOnly Property ResultsView As ResultsViewer
+        Get
+            If _resultsView Is Nothing Then _resultsView = New ResultsViewer
+            Return _resultsView
+        End Get
+    End Property
+
+    ''' <summary>The recent-file entries 1 to 20 of the panel's recent list, made on first use.</summary>
+    Public ReadOnly Property FileItems As ToolStripMenuItem()
+        Get
+            If _fileItems Is Nothing Then
+                ReDim _fileItems(20)
+                For i As Integer = 1 To 20
+                    _fileItems(i) = New ToolStripMenuItem()
+                    _fileItems(i).Visible = False
+                    RecentList.Items.Add(_fileItems(i))
+                Next
+            End If
+            Return _fileItems
+        End Get
+    End Property
+
+    ''' <summary>The separator above the recent-file entries, shown while there are any.</summary>
+    Public Function RecentSeparator() As ToolStripSeparator
+        If _recentSeparator Is Nothing Then
+            _recentSeparator = New ToolStripSeparator()
+            RecentList.Items.Insert(0, _recentSeparator)
+        End If
+        Return _recentSeparator
+    End Function
+
+    ''' <summary>A document view that loads the rich-text file DocumentPath names.</summary>
+    Public Class ResultsViewer
+        Inherits TXTextControl.TextControl
+
+        Public DocumentPath As String
+
+        ''' <summary>Empties the view; with clearPath the document name is dropped too.</summary>
+        Public Sub Reset(ByVal clearPath As Boolean)
+            Clear()
+            If clearPath Then DocumentPath = ""
+        End Sub
+
+        Public Sub LoadDocument()
+            If DocumentPath <> "" AndAlso IO.File.Exists(DocumentPath) Then Load(DocumentPath, TXTextControl.StreamType.RichTextFormat)
+        End Sub
+    End Class
+
+End Class
+End Namespace
