@@ -31,3 +31,52 @@ Public Class PanelLayoutTests
         Assert.Equal(-1, items(19).Page)
     End Sub
 End Class
+
+Public Class PanelFileTests
+    Private Shared Function Page() As SharedTypes.PanelObjType()
+        Dim n As Integer, items() As SharedTypes.PanelObjType = Nothing, title As String = ""
+        Dim state As New LabelLayout.PanelState()
+        LabelLayout.BuildPanelObjects(134, n, items, title, state)
+        Return items
+    End Function
+
+    <Fact>
+    Public Sub PanelSavedToAFileReadsBackItsValues()
+        ' A trial that has not run out: no item is held to its trial default.
+        SharedState.Store = New ReportModule.ExportOptions()
+        SharedState.Store.Status = ReportModule.StatusCode.Pending
+        Dim items() As SharedTypes.PanelObjType = Page()
+        For i As Integer = 1 To UBound(items)
+            items(i).V(0) = items(i).D(0)
+        Next
+        items(1).V(0) = 1
+        items(4).V(0) = "0.01 0.05"
+        items(5).V(0) = "0.9"
+        Dim path As String = IO.Path.GetTempFileName()
+        Dim result As Integer, count As Integer = UBound(items), mode As Integer = 2, proc As Integer = 134
+        LabelLayout.WritePanelObjects(result, mode, path, count, items, proc)
+        Assert.Equal(1, result)
+
+        Dim back() As SharedTypes.PanelObjType = Page()
+        LabelLayout.ReadPanelObjects(path, count, proc, back)
+        IO.File.Delete(path)
+        Assert.Equal(1, CInt(back(1).V(0)))
+        Assert.Equal("0.01 0.05", CStr(back(4).V(0)))
+        Assert.Equal("0.9", CStr(back(5).V(0)))
+        Assert.Equal(CStr(items(2).V(0)), CStr(back(2).V(0)))
+    End Sub
+
+    <Fact>
+    Public Sub ValueOutsideItsRangeIsRefused()
+        Dim field As New SharedTypes.PanelObjType
+        field.Type = 80
+        field.RangeMin = 0
+        field.RangeMax = 1
+        field.QuickListVals = New Object() {}
+        Dim msg As String = ""
+        Assert.True(LabelLayout.ValidateEntry("0.01 0.05", field, msg, 0))
+        Assert.Equal("", msg)
+        Assert.False(LabelLayout.ValidateEntry("2", field, msg, 0))
+        Assert.Equal("2", msg)
+    End Sub
+End Class
