@@ -79,4 +79,25 @@ Public Class PanelFileTests
         Assert.False(LabelLayout.ValidateEntry("2", field, msg, 0))
         Assert.Equal("2", msg)
     End Sub
+
+    <Fact>
+    Public Sub RestrictedTrialHoldsAlphaToItsTrialDefault()
+        Dim field As New SharedTypes.PanelObjType
+        field.RangeType = PASS_15.Enums._RangeType.Alpha
+        ReDim field.V(0)
+        field.V(0) = 0.05
+        SharedState.Store = New ReportModule.ExportOptions()
+        SharedState.Store.Status = ReportModule.StatusCode.None
+        LabelLayout.UpdateTrialDisable(field, 0)
+        Assert.True(field.TrialDisable)
+        LabelLayout.ApplyTrialDefault(field, 0)
+        Assert.Equal(0.15, CDbl(field.V(0)))
+        ' The full trial (Pending) leaves the value as entered.
+        field.V(0) = 0.05
+        SharedState.Store.Status = ReportModule.StatusCode.Pending
+        LabelLayout.UpdateTrialDisable(field, 0)
+        LabelLayout.ApplyTrialDefault(field, 0)
+        Assert.False(field.TrialDisable)
+        Assert.Equal(0.05, CDbl(field.V(0)))
+    End Sub
 End Class
