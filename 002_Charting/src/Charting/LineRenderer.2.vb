@@ -76,7 +76,7 @@ Partial Module LineRenderer
 
 		Dim bmp As System.Drawing.Bitmap
 		bmp = New System.Drawing.Bitmap(CInt(PicScaleWidth), CInt(PicScaleHeight))
-		linet = LineMini(LineData)
+		linet = GetLineFormat(LineData)
 		Using g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(bmp)
 			g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
 			With lpoints
@@ -249,17 +249,17 @@ Partial Module LineRenderer
 		Dim MinMax As XYMinMaxType
 		Select Case Inverted
 			Case False
-				AxisGeometry.CheckBounds(PointArray(0), Inverted, x1, y1, MinMax)
-				AxisGeometry.CheckBounds(PointArray(1), Inverted, x1, y2, MinMax)
-				AxisGeometry.CheckBounds(PointArray(2), Inverted, x2, y2, MinMax)
-				AxisGeometry.CheckBounds(PointArray(3), Inverted, x2, y1, MinMax)
-				AxisGeometry.CheckBounds(PointArray(4), Inverted, x1, y1, MinMax)
+				AxisGeometry.SetPoint(PointArray(0), Inverted, x1, y1, MinMax)
+				AxisGeometry.SetPoint(PointArray(1), Inverted, x1, y2, MinMax)
+				AxisGeometry.SetPoint(PointArray(2), Inverted, x2, y2, MinMax)
+				AxisGeometry.SetPoint(PointArray(3), Inverted, x2, y1, MinMax)
+				AxisGeometry.SetPoint(PointArray(4), Inverted, x1, y1, MinMax)
 			Case True
-				AxisGeometry.CheckBounds(PointArray(0), Inverted, x1, y1, MinMax)
-				AxisGeometry.CheckBounds(PointArray(1), Inverted, x1, y2, MinMax)
-				AxisGeometry.CheckBounds(PointArray(2), Inverted, x2, y2, MinMax)
-				AxisGeometry.CheckBounds(PointArray(3), Inverted, x2, y1, MinMax)
-				AxisGeometry.CheckBounds(PointArray(4), Inverted, x1, y1, MinMax)
+				AxisGeometry.SetPoint(PointArray(0), Inverted, x1, y1, MinMax)
+				AxisGeometry.SetPoint(PointArray(1), Inverted, x1, y2, MinMax)
+				AxisGeometry.SetPoint(PointArray(2), Inverted, x2, y2, MinMax)
+				AxisGeometry.SetPoint(PointArray(3), Inverted, x2, y1, MinMax)
+				AxisGeometry.SetPoint(PointArray(4), Inverted, x1, y1, MinMax)
 		End Select
 		LineGroupSegments(0, LineFormatSymbol, LineData, 4, PointArray, MinMax, MetaType, g)
 	End Sub
@@ -294,7 +294,7 @@ Partial Module LineRenderer
 		bigRect = New System.Drawing.RectangleF(x1, bottom, myfill.Bounds.Width, myfill.Bounds.Height)
 		If LineData.Style.Width > 0 Then
 			Using pen As System.Drawing.Pen = New System.Drawing.Pen(interiorbrush, LineData.Style.Width)
-				ChartHelpers.ApplyPenPattern(LineData.Style.Pattern.PatternChoice, pen)
+				ChartHelpers.ApplyDashPattern(LineData.Style.Pattern.PatternChoice, pen)
 				g.DrawEllipse(pen, bigRect)
 			End Using
 		End If
@@ -338,7 +338,7 @@ Partial Module LineRenderer
 			xnew = StartPoint.X + xdif + ((xdif * Q * cosangle) - ydif * negx * sinangle)
 			ynew = StartPoint.Y + (sign * ydif) + (xdif * Q * sinangle + ydif * negx * cosangle)
 			With PointArray(iData - 1)
-				AxisGeometry.CheckBounds(PointArray(iData - 1), False, CInt(xnew), CInt(ynew), MinMax)
+				AxisGeometry.SetPoint(PointArray(iData - 1), False, CInt(xnew), CInt(ynew), MinMax)
 			End With
 		Next
 	End Sub
@@ -365,7 +365,7 @@ Partial Module LineRenderer
 			Dim MinMaxTemp As XYMinMaxType
 			ComputeEllipsePoints(StartPoint, EndPoint, NumberPoints, PointArray, MinMaxTemp)
 			' NumberPoints - 1, here 199, is the highest index of PointArray.
-			LineSegments(0, LineData, NumberPoints - 1, PointArray, MinMaxTemp, MetaType, g)
+			DrawPolyline(0, LineData, NumberPoints - 1, PointArray, MinMaxTemp, MetaType, g)
 		End If
 
 
@@ -538,5 +538,78 @@ Partial Module LineRenderer
 		End If
 	End Sub
 
+	''' <summary>
+	''' Draws the line from (px1, py1) to (px2, py2) in the format of group groupIndex of LineData, its fill
+	''' following the symbols when the lines are formatted by group.
+	''' </summary>
+	Friend Sub DrawPlotLine(ByVal Direction As _LineDirection, ByVal px1 As Integer, ByVal py1 As Integer, ByVal px2 As Integer, ByVal py2 As Integer, ByVal groupIndex As Integer, ByVal LineData As LineGroupsStructure, ByVal Symbols As SymbolGroupsStructure, ByRef g As System.Drawing.Graphics)
+		LineData.Grp = groupIndex
+		DrawSimpleLine(Direction, px1, py1, px2, py2, GetLineFormat(LineData, Symbols), g)
+	End Sub
+
+	''' <summary>
+	''' Draws the line of a dot plot from (x1, y1) to (x2, y2), given along the category and value axes, in the
+	''' format of group groupIndex, clipped to the axes; Rotated charts have the categories on the vertical axis.
+	''' </summary>
+	Friend Sub DrawPlotLine(ByVal Rotated As Boolean, ByVal VertDirection As Integer, ByVal groupIndex As Integer, ByVal x1 As Integer, ByVal y1 As Integer,
+				   ByVal x2 As Integer, ByVal y2 As Integer, ByVal LineData As LineGroupsStructure, ByVal FillData As FillGroupsStructure, ByVal MetaType As MetaType, ByRef g As System.Drawing.Graphics)
+		LineData.Grp = groupIndex
+		If Rotated Then
+			DrawConnector(_LineDirection.Horizontal, y1, x1, y2, x2, LineData, FillData, MetaType, g)
+		Else
+			DrawConnector(_LineDirection.Vertical, x1, y1, x2, y2, LineData, FillData, MetaType, g)
+		End If
+	End Sub
+
+	''' <summary>Draws lines through points(0) to points(lastIndex) with the pen.</summary>
+	Friend Sub DrawPolyline(ByVal lastIndex As Integer, ByVal points() As System.Drawing.Point, ByVal linePen As System.Drawing.Pen, ByRef g As System.Drawing.Graphics)
+		If lastIndex < 1 Then Exit Sub
+		Dim path(lastIndex) As System.Drawing.Point
+		Array.Copy(points, path, lastIndex + 1)
+		g.DrawLines(linePen, path)
+	End Sub
+
+	''' <summary>DrawPolyline clipped to the plot area: each piece inside the axes is drawn.</summary>
+	Friend Sub DrawMetaPolyline(ByVal lastIndex As Integer, ByVal points() As System.Drawing.Point, ByVal linePen As System.Drawing.Pen, ByVal MetaType As MetaType, ByRef g As System.Drawing.Graphics)
+		Dim pieces As ContourSet
+		ClipPolygonToAxes(lastIndex, points, MetaType, pieces)
+		For piece As Integer = 1 To pieces.ContourCount
+			DrawPolyline(pieces.Contours(piece).LastIndex, pieces.Contours(piece).Points, linePen, g)
+		Next piece
+	End Sub
+
+	''' <summary>
+	''' Draws points(firstIndex) to points(lastIndex) in a line format, its fill spread over the points' bounds.
+	''' </summary>
+	Friend Sub DrawPolyline(ByVal firstIndex As Integer, ByVal LineData As LineStructure, ByVal lastIndex As Integer, ByVal points() As System.Drawing.Point, ByVal Bounds As XYMinMaxType, ByRef g As System.Drawing.Graphics)
+		If lastIndex - firstIndex < 1 Then Exit Sub
+		Dim linePen As System.Drawing.Pen = PolylinePen(LineData, Bounds)
+		Dim path(lastIndex - firstIndex) As System.Drawing.Point
+		Array.Copy(points, firstIndex, path, 0, lastIndex - firstIndex + 1)
+		g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+		DrawPolyline(lastIndex - firstIndex, path, linePen, g)
+		linePen.Dispose()
+	End Sub
+
+	''' <summary>The same, clipped to the plot area.</summary>
+	Friend Sub DrawPolyline(ByVal firstIndex As Integer, ByVal LineData As LineStructure, ByVal lastIndex As Integer, ByVal points() As System.Drawing.Point, ByVal Bounds As XYMinMaxType, ByVal MetaType As MetaType, ByRef g As System.Drawing.Graphics)
+		If lastIndex - firstIndex < 1 Then Exit Sub
+		Dim linePen As System.Drawing.Pen = PolylinePen(LineData, Bounds)
+		Dim path(lastIndex - firstIndex) As System.Drawing.Point
+		Array.Copy(points, firstIndex, path, 0, lastIndex - firstIndex + 1)
+		g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+		DrawMetaPolyline(lastIndex - firstIndex, path, linePen, MetaType, g)
+		linePen.Dispose()
+	End Sub
+
+	''' <summary>The pen of a line format whose fill spans the box of the given bounds.</summary>
+	Private Function PolylinePen(ByVal LineData As LineStructure, ByVal Bounds As XYMinMaxType) As System.Drawing.Pen
+		Dim box As LinePointsStructure
+		box.BX1 = Bounds.XMin : box.BY1 = Bounds.YMin : box.BX2 = Bounds.XMax : box.BY2 = Bounds.YMax
+		box.X1 = box.BX1 : box.Y1 = box.BY1 : box.X2 = box.BX2 : box.Y2 = box.BY2
+		Dim linePen As New System.Drawing.Pen(System.Drawing.Color.Black, 1)
+		DrawStyledLine(5, LineData, box, linePen)
+		Return linePen
+	End Function
 End Module
 End Namespace
