@@ -300,7 +300,7 @@ namespace Extreme.Statistics.TimeSeriesAnalysis
         public override double GetLogLikelihood()
         {
             if (!Computed)
-                throw Model.InvalidOperationException();
+                throw Model.CreateNotComputedException();
 
             return logLikelihood;
         }
@@ -308,7 +308,7 @@ namespace Extreme.Statistics.TimeSeriesAnalysis
         public override double GetAkaikeInformationCriterion()
         {
             if (!Computed)
-                throw Model.InvalidOperationException();
+                throw Model.CreateNotComputedException();
 
             // The parameter count includes degrees of freedom only when they are estimated.
             return 2 * (1 + p + q + (computeStudentTDegreesOfFreedom ? 1 : 0) - GetLogLikelihood());
@@ -317,7 +317,7 @@ namespace Extreme.Statistics.TimeSeriesAnalysis
         public override double GetBayesianInformationCriterion()
         {
             if (!Computed)
-                throw Model.InvalidOperationException();
+                throw Model.CreateNotComputedException();
 
             return (1 + p + q + (computeStudentTDegreesOfFreedom ? 1 : 0)) * Math.Log(length) - 2 * GetLogLikelihood();
         }
@@ -549,7 +549,7 @@ namespace Extreme.Statistics.TimeSeriesAnalysis
             get
             {
                 if (!Computed)
-                    throw Model.InvalidOperationException();
+                    throw Model.CreateNotComputedException();
                 return garchParameters;
             }
         }
@@ -563,7 +563,7 @@ namespace Extreme.Statistics.TimeSeriesAnalysis
             get
             {
                 if (!Computed)
-                    throw Model.InvalidOperationException();
+                    throw Model.CreateNotComputedException();
                 return archParameters;
             }
         }
@@ -576,7 +576,7 @@ namespace Extreme.Statistics.TimeSeriesAnalysis
             get
             {
                 if (!Computed)
-                    throw Model.InvalidOperationException();
+                    throw Model.CreateNotComputedException();
                 return Parameters[0];
             }
         }
@@ -592,7 +592,7 @@ namespace Extreme.Statistics.TimeSeriesAnalysis
         public SymmetricMatrix GetVarianceCovarianceMatrix()
         {
             if (!Computed)
-                throw Model.InvalidOperationException();
+                throw Model.CreateNotComputedException();
             return varianceCovariance;
         }
 
@@ -611,7 +611,7 @@ namespace Extreme.Statistics.TimeSeriesAnalysis
         public Vector Forecast(int steps, Vector responses, Vector variances)
         {
             if (!Computed)
-                throw Model.InvalidOperationException();
+                throw Model.CreateNotComputedException();
 
             int max = Math.Max(p, q);
             int count = max + steps;
