@@ -725,6 +725,52 @@ namespace Extreme.Mathematics
         }
 
         /// <summary>
+        /// Divides column j by factors[j], in place.
+        /// </summary>
+        public Matrix UnscaleColumns(Vector factors)
+        {
+            if (ReferenceEquals(factors, null))
+                throw new ArgumentNullException("factors");
+            if (factors.Length != columnCount)
+                throw new DimensionMismatchException(DimensionType.Length, "factors", DimensionType.Column);
+            for (int j = 0; j < columnCount; j++)
+                for (int i = 0; i < rowCount; i++)
+                    SetValue(GetValue(i, j) / factors.GetValue(j), i, j);
+            return this;
+        }
+
+        /// <summary>
+        /// A vector with <paramref name="function"/> applied to each row.
+        /// </summary>
+        public DenseVector ApplyToRows(Func<Vector, double> function)
+        {
+            if (function == null)
+                throw new ArgumentNullException("function");
+            DenseVector result = Vector.Create(rowCount);
+            for (int i = 0; i < rowCount; i++)
+                result[i] = function(GetRow(i));
+            return result;
+        }
+
+        /// <summary>
+        /// The difference of two matrices of the same size, element by element.
+        /// </summary>
+        public static DenseMatrix operator -(Matrix left, Matrix right)
+        {
+            if (ReferenceEquals(left, null))
+                throw new ArgumentNullException("left");
+            if (ReferenceEquals(right, null))
+                throw new ArgumentNullException("right");
+            if (left.rowCount != right.rowCount || left.columnCount != right.columnCount)
+                throw new DimensionMismatchException(DimensionType.Row, "left", DimensionType.Row, "right");
+            DenseMatrix result = Matrix.Create(left.rowCount, left.columnCount);
+            for (int j = 0; j < left.columnCount; j++)
+                for (int i = 0; i < left.rowCount; i++)
+                    result[i, j] = left.GetValue(i, j) - right.GetValue(i, j);
+            return result;
+        }
+
+        /// <summary>
         /// A copy that shares the storage of this matrix.
         /// </summary>
         internal Matrix ShallowCopy()

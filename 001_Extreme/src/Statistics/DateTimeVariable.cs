@@ -153,6 +153,21 @@ namespace Extreme.Statistics
             set { SetValue(value, index); }
         }
 
+        /// <summary>Gets the sample standard deviation of the values that are not missing.</summary>
+        public TimeSpan StandardDeviation { get { return Stats.StandardDeviation(GetValidValues()); } }
+
+        /// <summary>Gets the standard deviation of the values that are not missing, as a population.</summary>
+        public TimeSpan PopulationStandardDeviation { get { return Stats.PopulationStandardDeviation(GetValidValues()); } }
+
+        private DateTime[] GetValidValues()
+        {
+            List<DateTime> valid = new List<DateTime>(Length);
+            for (int i = 0; i < Length; i++)
+                if (!IsMissing(i))
+                    valid.Add(this[i]);
+            return valid.ToArray();
+        }
+
         /// <summary>Returns the values in their filtered, sorted order.</summary>
         public new DateTime[] ToArray()
         {

@@ -234,6 +234,95 @@ namespace Extreme.Statistics
             return sum / kept;
         }
 
+        /// <summary>Gets the sum of the values that are not missing.</summary>
+        public double Sum { get { return Stats.Sum(GetValidValues()); } }
+
+        /// <summary>Gets the sum of the squares of the values that are not missing.</summary>
+        public double SumOfSquares { get { return Stats.SumOfSquares(GetValidValues()); } }
+
+        /// <summary>Gets the smallest value that is not missing.</summary>
+        public double Minimum { get { return Stats.Min(GetValidValues()); } }
+
+        /// <summary>Gets the largest value that is not missing.</summary>
+        public double Maximum { get { return Stats.Max(GetValidValues()); } }
+
+        /// <summary>Gets the difference between the largest and the smallest value.</summary>
+        public double Range { get { return Stats.Range(GetValidValues()); } }
+
+        /// <summary>Gets the square root of the mean of the squares.</summary>
+        public double RootMeanSquare { get { return Stats.RootMeanSquare(GetValidValues()); } }
+
+        /// <summary>Gets the variance of the values as a population (divided by n).</summary>
+        public double PopulationVariance { get { return Stats.PopulationVariance(GetValidValues()); } }
+
+        /// <summary>Gets the standard deviation of the values as a population.</summary>
+        public double PopulationStandardDeviation { get { return Stats.PopulationStandardDeviation(GetValidValues()); } }
+
+        /// <summary>Gets the sample skewness.</summary>
+        public double Skewness { get { return Stats.Skewness(GetValidValues()); } }
+
+        /// <summary>Gets the sample (excess) kurtosis.</summary>
+        public double Kurtosis { get { return Stats.Kurtosis(GetValidValues()); } }
+
+        /// <summary>Gets the skewness of the values as a population.</summary>
+        public double PopulationSkewness { get { return Stats.PopulationSkewness(GetValidValues()); } }
+
+        /// <summary>Gets the (excess) kurtosis of the values as a population.</summary>
+        public double PopulationKurtosis { get { return Stats.PopulationKurtosis(GetValidValues()); } }
+
+        /// <summary>Returns the geometric mean of the values that are not missing.</summary>
+        public double GetGeometricMean() { return Stats.GeometricMean(GetValidValues()); }
+
+        /// <summary>Returns the harmonic mean of the values that are not missing.</summary>
+        public double GetHarmonicMean() { return Stats.HarmonicMean(GetValidValues()); }
+
+        /// <summary>Returns the distance between the first and the third quartile.</summary>
+        public double GetInterQuartileRange() { return Stats.InterQuartileRange(GetValidValues()); }
+
+        /// <summary>Returns the autocorrelation of the values at the given lag.</summary>
+        public double GetAutocorrelation(int lag) { return Stats.Autocorrelation(GetValidValues(), lag); }
+
+        /// <summary>Returns the covariance with another variable, over the positions where neither is missing.</summary>
+        public double GetCovariance(NumericalVariable other)
+        {
+            double[] x, y;
+            GetValidPairs(other, out x, out y);
+            return Stats.Covariance(x, y);
+        }
+
+        /// <summary>Returns the correlation with another variable, over the positions where neither is missing.</summary>
+        public double GetCorrelation(NumericalVariable other)
+        {
+            double[] x, y;
+            GetValidPairs(other, out x, out y);
+            return Stats.Correlation(x, y);
+        }
+
+        /// <summary>Returns the rank correlation with another variable, over the positions where neither is missing.</summary>
+        public double GetRankCorrelation(NumericalVariable other)
+        {
+            double[] x, y;
+            GetValidPairs(other, out x, out y);
+            return Stats.RankCorrelation(x, y);
+        }
+
+        private void GetValidPairs(NumericalVariable other, out double[] x, out double[] y)
+        {
+            if (other == null)
+                throw new ArgumentNullException("other");
+            if (other.Length != Length)
+                throw new Extreme.Mathematics.DimensionMismatchException(Extreme.Mathematics.DimensionType.Length, "this", Extreme.Mathematics.DimensionType.Length, "other");
+            List<double> xs = new List<double>(Length), ys = new List<double>(Length);
+            for (int i = 0; i < Length; i++)
+            {
+                if (double.IsNaN(this[i]) || double.IsNaN(other[i])) continue;
+                xs.Add(this[i]);
+                ys.Add(other[i]);
+            }
+            x = xs.ToArray();
+            y = ys.ToArray();
+        }
+
         /// <summary>
         /// Splits the values by the levels of <paramref name="groups"/>: element i holds, in
         /// order, the values whose group is level i of its scale.

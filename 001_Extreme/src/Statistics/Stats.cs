@@ -4796,8 +4796,7 @@ namespace Extreme.Statistics
                     matrix[i, j] = d;
                 }
             }
-            Matrix m = Matrix.Create(span, polynomialDegree + 1, matrix.From(-currentWeightIndex, 0),
-                MatrixElementOrder.ColumnMajor);
+            Matrix m = Matrix.Create(span, polynomialDegree + 1, matrix.From(-currentWeightIndex, 0));
             // Solving (MᵀM)X = Mᵀ gives the least-squares pseudo-inverse. Row k maps window values
             // to the k-th polynomial coefficient.
             Matrix products =

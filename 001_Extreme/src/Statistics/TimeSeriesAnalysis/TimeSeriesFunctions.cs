@@ -45,7 +45,7 @@ namespace Extreme.Statistics.TimeSeriesAnalysis
                 // entries remaining. For example, n = 3, order = 1 and centered values (-1, 0, 1)
                 // give acv = (2, 0).
                 Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(
-                    Math.Min(order + 1, n - i), array[i], slice, (ArraySlice<double>)acv);
+                    Math.Min(order + 1, n - i), array[i], slice, new ArraySlice<double>(acv));
             }
 
             return Vector.Create(acv, true);
@@ -81,7 +81,7 @@ namespace Extreme.Statistics.TimeSeriesAnalysis
                 // This is the same accumulation as the NumericalVariable overload. Row i adds x[i]
                 // times the tail starting at i into acv, and the count is capped at n - i.
                 Extreme.Mathematics.CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(
-                    Math.Min(order + 1, n - i), array[i], slice, (ArraySlice<double>)acv);
+                    Math.Min(order + 1, n - i), array[i], slice, new ArraySlice<double>(acv));
             }
 
             return Vector.Create(acv, true);
