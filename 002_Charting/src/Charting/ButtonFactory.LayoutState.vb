@@ -1,11 +1,12 @@
 Namespace Charting
 Partial Module ButtonFactory
     Partial Public Structure LayoutState
-        ' The cursor of the layout: Position is the top and Adjustment the left of the next control,
-        ' DefaultSpacing the step between lines and columns; Counters holds one entry per pushed
-        ' level, Index the current one. Mode is the kind of the last element placed (UpdateState),
-        ' Dirty marks an input placed after a label, Highlight is set between BeginGroup and
-        ' EndGroup, IsComplete between BeginRow and EndRow.
+        ' The layout cursor fields as modUIEnums.vb declares them (Position the top and Adjustment
+        ' the left of the next control, DefaultSpacing the step, Counters one entry per pushed
+        ' level and Index the current one, Mode the kind last placed, Dirty, Highlight between
+        ' BeginGroup and EndGroup, IsComplete between BeginRow and EndRow). This file holds them
+        ' while modUIEnums.vb is out of the build, so that the panel's ProcessState has its type;
+        ' it goes when modUIEnums.vb comes in.
         Public Position As Integer
         Public Adjustment As Integer
         Public DefaultSpacing As Integer

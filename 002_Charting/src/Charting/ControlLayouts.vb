@@ -33,7 +33,7 @@ Module ControlLayouts
                 ' Nothing.
                 ReDim Buttons_Txt(Number_Buttons)
 
-                ' The calls between Build calls (Push, NextRow, NextColumn, SetColumn, MoveToY and
+                ' The calls between Build calls (Push, NextLine, NextColumn, SetColumn, MoveToY and
                 ' the group calls) are Subs on the same Buttons object. Moving a Build call across
                 ' one of them changes the state it runs against, so line order is part of the
                 ' layout.
@@ -81,7 +81,7 @@ Module ControlLayouts
                 Buttons_Txt(125) = Buttons.BuildVariablesBox(_ButtonType.TextBoxVarsMultiLine_0, StringTable2.GetText(542842), StringTable2.GetText(543369), 10, 3, 320, 0, 0, "", 0, 0)
 
                 ' Second block of this dialog. From here on, rows are built with NextColumn and
-                ' NextRow pairs: the control before NextColumn sits on the left, the one after it
+                ' NextLine pairs: the control before NextColumn sits on the left, the one after it
                 ' on the right of the same row.
                 Call Buttons.Push(115, 110, True)
                 Buttons_Txt(82) = Buttons.BuildHeading(StringTable2.GetText(548340), 0, 0, 0)
@@ -94,7 +94,7 @@ Module ControlLayouts
                 ' Only the offset differs: 215 here, 520 in slot 147, 225 in case 16.
                 Buttons_Txt(143) = Buttons.BuildLabel(StringTable2.GetText(29083), 215, 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(127) = Buttons.BuildCheckBox(StringTable2.GetText(548470), 1, 11, 0, "", 0, 0)
                 Buttons_Txt(128) = Buttons.BuildCheckBox(StringTable2.GetText(548593), 1, 14, 0, StringTable2.GetText(548654), 0, 0)
 
@@ -104,18 +104,18 @@ Module ControlLayouts
                 ' 140, 270, 55). A change to one usually needs the same change in the other.
                 Buttons_Txt(146) = Buttons.BuildListBox(_ButtonType.List_1, StringTable2.GetText(548667), 0, 1604, 36, 140, 270, 55, "", 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(102) = Buttons.BuildCheckBox(StringTable2.GetText(548682), 0, 18, 0, StringTable2.GetText(548743), 0, 0)
 
                 Call Buttons.NextColumn()
 
                 ' The trailing label in slot 147 belongs to this row. It is built after the combo
-                ' box without a NextRow in between.
+                ' box without a NextLine in between.
                 Buttons_Txt(110) = Buttons.BuildComboBox(_ButtonType.Combo_4, StringTable2.GetText(548806), StringTable2.GetText(548843), 1605, 51, 123, 271, 124, "", 0, 0, 0)
 
                 Buttons_Txt(147) = Buttons.BuildLabel(StringTable2.GetText(29083), 520, 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 ' The combo boxes in slots 105 and 107 share 90, 58 and 95 in their trailing size
                 ' arguments. The list boxes beside them share 120, 271 and 124.
                 Buttons_Txt(105) = Buttons.BuildComboBox(_ButtonType.Combo_4, StringTable2.GetText(548860), StringTable2.GetText(548885), 645, 1560, 90, 58, 95, "", 0, 0, 0)
@@ -123,13 +123,13 @@ Module ControlLayouts
                 Call Buttons.NextColumn()
                 Buttons_Txt(109) = Buttons.BuildListBox(_ButtonType.List_1, StringTable2.GetText(548894), 1, 647, 1563, 120, 271, 124, "", 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(107) = Buttons.BuildComboBox(_ButtonType.Combo_4, StringTable2.GetText(548919), StringTable2.GetText(5600), 69, 1561, 90, 58, 95, "", 0, 0, 0)
 
                 Call Buttons.NextColumn()
                 Buttons_Txt(108) = Buttons.BuildListBox(_ButtonType.List_1, StringTable2.GetText(548936), 0, 89, 141, 120, 271, 124, "", 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(155) = Buttons.BuildCheckBox(StringTable2.GetText(548969), 0, 67, 0, "", 0, 0)
                 Buttons_Txt(156) = Buttons.BuildCheckBox(StringTable2.GetText(549076), 0, 68, 0, "", 0, 0)
 
@@ -146,7 +146,7 @@ Module ControlLayouts
                 ' values. Only the fourth argument differs: 35 here, 70 there.
                 Buttons_Txt(145) = Buttons.BuildListBox(_ButtonType.List_1, StringTable2.GetText(549171), 0, 1603, 35, 215, 235, 35, "", 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(118) = Buttons.BuildSubHeading(StringTable2.GetText(549178), 0, 0, 0, 0)
                 Buttons_Txt(129) = Buttons.BuildCheckBox(StringTable2.GetText(549199), 1, 19, 0, "", 0, 0)
 
@@ -155,13 +155,13 @@ Module ControlLayouts
                 ' the fourth argument, where the left-hand ones pass 0.
                 Buttons_Txt(137) = Buttons.BuildCheckBox(StringTable2.GetText(549242), 0, 29, 300, "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(130) = Buttons.BuildCheckBox(StringTable2.GetText(549319), 1, 21, 0, "", 0, 0)
 
                 Call Buttons.NextColumn()
                 Buttons_Txt(138) = Buttons.BuildCheckBox(StringTable2.GetText(549366), 0, 30, 300, "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(139) = Buttons.BuildCheckBox(StringTable2.GetText(549447), 0, 32, 0, StringTable2.GetText(549460), 0, 0)
 
                 Call Buttons.NextColumn()
@@ -170,7 +170,7 @@ Module ControlLayouts
                 Buttons_Txt(140) = Buttons.BuildTextBox(_ButtonType.TextBox_3, StringTable2.GetText(549493), StringTable2.GetText(100862), 33, 0, 90, 125, 30, "", 0, 0, 0, 0)
                 Buttons_Txt(141) = Buttons.BuildTextBox(_ButtonType.TextBox_3, StringTable2.GetText(549500), StringTable2.GetText(100862), 34, 0, 90, 260, 30, "", 0, 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(144) = Buttons.BuildSubHeading(StringTable2.GetText(409008), 0, 0, 0, 0)
                 Buttons_Txt(103) = Buttons.BuildCheckBox(StringTable2.GetText(549507), 0, 23, 0, StringTable2.GetText(549544), 0, 0)
 
@@ -179,7 +179,7 @@ Module ControlLayouts
                 ' other combo box in this Case uses that pair.
                 Buttons_Txt(104) = Buttons.BuildComboBox(_ButtonType.Combo_4, StringTable2.GetText(549557), StringTable2.GetText(549598), 651, 37, 0, 240, 146, "", 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(75) = Buttons.BuildCheckBox(StringTable2.GetText(549609), 1, 24, 0, "", 0, 0)
                 Buttons_Txt(132) = Buttons.BuildCheckBox(StringTable2.GetText(549644), 1, 25, 0, "", 0, 0)
 
@@ -190,7 +190,7 @@ Module ControlLayouts
                 Call Buttons.NextColumn()
                 Buttons_Txt(149) = Buttons.BuildComboBox(_ButtonType.Combo_4, StringTable2.GetText(549768), StringTable2.GetText(540441), 9, 54, 90, 240, 130, "", 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
 
                 Call Buttons.Push(115, 110, True)
                 Buttons_Txt(84) = Buttons.BuildHeading(StringTable2.GetText(541366), 0, 0, 0)
@@ -270,7 +270,7 @@ Module ControlLayouts
                 Call Buttons.NextColumn()
                 Buttons_Txt(108) = Buttons.BuildLabelTitle(StringTable2.GetText(550160), 319, 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(1) = Buttons.BuildSingleVarBox(_ButtonType.TextBoxSingleVar_5, StringTable2.GetText(36973), StringTable2.GetText(539774), 563, 0, 0, 0, "", 0, 0, 0)
 
                 Call Buttons.NextColumn()
@@ -278,7 +278,7 @@ Module ControlLayouts
                 ' Plot5Columns) in place of table text. They share every numeric argument.
                 Buttons_Txt(2) = Buttons.BuildListBox(_ButtonType.List_1, "Plot1Columns", 5, 143, 538, 110, 292, 0, "", 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(110) = Buttons.BuildSubHeading(StringTable2.GetText(550191), 0, 0, 0, 0)
 
                 Buttons_Txt(21) = Buttons.BuildLabelTitle(StringTable2.GetText(526893), 73, 0, 0, 0)
@@ -286,7 +286,7 @@ Module ControlLayouts
                 Call Buttons.NextColumn()
                 Buttons_Txt(111) = Buttons.BuildLabelTitle(StringTable2.GetText(550160), 319, 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 ' The single-variable boxes in slots 3, 5, 7 and 9 all take id 1238. Each supplies
                 ' its own trailing text, which slot 1 leaves empty.
                 Buttons_Txt(3) = Buttons.BuildSingleVarBox(_ButtonType.TextBoxSingleVar_5, StringTable2.GetText(550238), StringTable2.GetText(539774), 1238, 0, 0, 0, StringTable2.GetText(550243), 0, 0, 0)
@@ -294,25 +294,25 @@ Module ControlLayouts
                 Call Buttons.NextColumn()
                 Buttons_Txt(4) = Buttons.BuildListBox(_ButtonType.List_1, "Plot2Columns", 5, 143, 538, 110, 292, 0, "", 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(5) = Buttons.BuildSingleVarBox(_ButtonType.TextBoxSingleVar_5, StringTable2.GetText(550252), StringTable2.GetText(539869), 1238, 0, 0, 0, StringTable2.GetText(539932), 0, 0, 0)
 
                 Call Buttons.NextColumn()
                 Buttons_Txt(6) = Buttons.BuildListBox(_ButtonType.List_1, "Plot3Columns", 5, 143, 538, 110, 292, 0, "", 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(7) = Buttons.BuildSingleVarBox(_ButtonType.TextBoxSingleVar_5, StringTable2.GetText(550257), StringTable2.GetText(539869), 1238, 0, 0, 0, StringTable2.GetText(550262), 0, 0, 0)
 
                 Call Buttons.NextColumn()
                 Buttons_Txt(8) = Buttons.BuildListBox(_ButtonType.List_1, "Plot4Columns", 5, 143, 538, 110, 292, 0, "", 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(9) = Buttons.BuildSingleVarBox(_ButtonType.TextBoxSingleVar_5, StringTable2.GetText(36978), StringTable2.GetText(539869), 1238, 0, 0, 0, StringTable2.GetText(550271), 0, 0, 0)
 
                 Call Buttons.NextColumn()
                 Buttons_Txt(10) = Buttons.BuildListBox(_ButtonType.List_1, "Plot5Columns", 5, 143, 538, 110, 292, 0, "", 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(92) = Buttons.BuildHeading(StringTable2.GetText(527420), 0, 0, 0)
 
                 ' Unlike the blocks built with Push, this block moves columns with SetColumn
@@ -431,13 +431,13 @@ Module ControlLayouts
                 Buttons_Txt(9) = Buttons.BuildCheckBox(StringTable2.GetText(551223), 0, 549, t, "", 0, 0)
                 Buttons_Txt(12) = Buttons.BuildCheckBox(StringTable2.GetText(551234), 0, 549, zp, "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(7) = Buttons.BuildCheckBox(StringTable2.GetText(551241), 0, 549, yp, "", 0, 0)
 
                 Call Buttons.NextColumn()
                 Buttons_Txt(10) = Buttons.BuildCheckBox(StringTable2.GetText(551248), 0, 549, t, "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(8) = Buttons.BuildCheckBox(StringTable2.GetText(551263), 0, 549, yp, "", 0, 0)
 
                 Call Buttons.NextColumn()
@@ -445,7 +445,7 @@ Module ControlLayouts
                 ' other box in the grid passes 0.
                 Buttons_Txt(11) = Buttons.BuildCheckBox(StringTable2.GetText(413411), 1, 549, t, "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(102) = Buttons.BuildSubHeading(StringTable2.GetText(547477), 0, 0, 0, 0)
 
                 Call Buttons.BeginGroup()
@@ -470,19 +470,19 @@ Module ControlLayouts
                 Buttons_Txt(16) = Buttons.BuildCheckBox(StringTable2.GetText(551338), 0, 549, t, "", 0, 0)
                 Buttons_Txt(19) = Buttons.BuildCheckBox(StringTable2.GetText(551349), 0, 549, zp, "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(14) = Buttons.BuildCheckBox(StringTable2.GetText(551356), 0, 549, yp, "", 0, 0)
 
                 Call Buttons.NextColumn()
                 Buttons_Txt(17) = Buttons.BuildCheckBox(StringTable2.GetText(551363), 0, 549, t, "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(15) = Buttons.BuildCheckBox(StringTable2.GetText(551378), 0, 549, yp, "", 0, 0)
 
                 Call Buttons.NextColumn()
                 Buttons_Txt(18) = Buttons.BuildCheckBox(StringTable2.GetText(42258), 1, 549, t, "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(87) = Buttons.FormatVertSpacer(10)
 
                 Call Buttons.BeginGroup()
@@ -499,19 +499,19 @@ Module ControlLayouts
                 Buttons_Txt(23) = Buttons.BuildCheckBox(StringTable2.GetText(551453), 0, 549, t, "", 0, 0)
                 Buttons_Txt(26) = Buttons.BuildCheckBox(StringTable2.GetText(551464), 0, 549, zp, "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(21) = Buttons.BuildCheckBox(StringTable2.GetText(551471), 0, 549, yp, "", 0, 0)
 
                 Call Buttons.NextColumn()
                 Buttons_Txt(24) = Buttons.BuildCheckBox(StringTable2.GetText(551478), 0, 549, t, "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(22) = Buttons.BuildCheckBox(StringTable2.GetText(551493), 0, 549, yp, "", 0, 0)
 
                 Call Buttons.NextColumn()
                 Buttons_Txt(25) = Buttons.BuildCheckBox(StringTable2.GetText(413405), 1, 549, t, "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(88) = Buttons.FormatVertSpacer(10)
 
                 Call Buttons.BeginGroup()
@@ -528,19 +528,19 @@ Module ControlLayouts
                 Buttons_Txt(30) = Buttons.BuildCheckBox(StringTable2.GetText(551568), 0, 549, t, "", 0, 0)
                 Buttons_Txt(33) = Buttons.BuildCheckBox(StringTable2.GetText(551579), 0, 549, zp, "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(28) = Buttons.BuildCheckBox(StringTable2.GetText(551586), 0, 549, yp, "", 0, 0)
 
                 Call Buttons.NextColumn()
                 Buttons_Txt(31) = Buttons.BuildCheckBox(StringTable2.GetText(551593), 0, 549, t, "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(29) = Buttons.BuildCheckBox(StringTable2.GetText(551608), 0, 549, yp, "", 0, 0)
 
                 Call Buttons.NextColumn()
                 Buttons_Txt(32) = Buttons.BuildCheckBox(StringTable2.GetText(506202), 1, 549, t, "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(89) = Buttons.FormatVertSpacer(10)
 
                 Call Buttons.BeginGroup()
@@ -557,19 +557,19 @@ Module ControlLayouts
                 Buttons_Txt(37) = Buttons.BuildCheckBox(StringTable2.GetText(551683), 0, 549, t, "", 0, 0)
                 Buttons_Txt(40) = Buttons.BuildCheckBox(StringTable2.GetText(551694), 0, 549, zp, "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(35) = Buttons.BuildCheckBox(StringTable2.GetText(551701), 0, 549, yp, "", 0, 0)
 
                 Call Buttons.NextColumn()
                 Buttons_Txt(38) = Buttons.BuildCheckBox(StringTable2.GetText(551708), 0, 549, t, "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(36) = Buttons.BuildCheckBox(StringTable2.GetText(551723), 0, 549, yp, "", 0, 0)
 
                 Call Buttons.NextColumn()
                 Buttons_Txt(39) = Buttons.BuildCheckBox(StringTable2.GetText(413408), 1, 549, t, "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 ' Ends the last check box grid before the next Push starts the list box section.
                 Call Buttons.EndGroup()
                 Call Buttons.Push(68, 140)
@@ -584,7 +584,7 @@ Module ControlLayouts
                 Buttons_Txt(113) = Buttons.BuildLabelTitle(StringTable2.GetText(551775), 270, 0, 0, 0)
                 Buttons_Txt(114) = Buttons.BuildLabelTitle(StringTable2.GetText(551802), 440, 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Call Buttons.BeginGroup()
                 ' In row r (0 to 4), the first column uses slot 42+r, the second 47+r and the
                 ' third 52+r. In every column the first two rows pass 5 in the third argument and
@@ -643,7 +643,7 @@ Module ControlLayouts
                 Call Buttons.NextColumn()
                 Buttons_Txt(115) = Buttons.BuildLabelTitle(StringTable2.GetText(550282), 100, 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 ' The titles form ten rows. Row r (0 to 9) puts its left combo box in slot 67+2r
                 ' and its right one in 68+2r, so the last row uses 85 and 86.
                 Buttons_Txt(67) = Buttons.BuildComboBox(_ButtonType.Combo_4, StringTable2.GetText(28068), "Plot 1 Title", 151, 567, 0, 0, 0, "", 0, 0, 0)
@@ -879,7 +879,7 @@ Module ControlLayouts
                 Call Buttons.NextColumn()
                 Buttons_Txt(16) = Buttons.BuildLabel(StringTable2.GetText(118789), 383, 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 ' Left column boxes use slots 1 to 3 and right column boxes 5 to 7. Each
                 ' right-hand box passes 210 in the same argument position where the left ones pass
                 ' 0.
@@ -890,19 +890,19 @@ Module ControlLayouts
                 ' 7, and only the slot tells them apart.
                 Buttons_Txt(5) = Buttons.BuildTextBox(_ButtonType.TextBox_3, "TitleRight", StringTable2.GetText(20309), 56, 0, 0, 210, 0, "", 0, 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(2) = Buttons.BuildTextBox(_ButtonType.TextBox_3, StringTable2.GetText(471434), StringTable2.GetText(20294), 57, 0, 0, 0, 0, "", 0, 0, 0, 0)
 
                 Call Buttons.NextColumn()
                 Buttons_Txt(6) = Buttons.BuildTextBox(_ButtonType.TextBox_3, "CaptionRight", StringTable2.GetText(20300), 57, 0, 0, 210, 0, "", 0, 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(3) = Buttons.BuildTextBox(_ButtonType.TextBox_3, StringTable2.GetText(471327), StringTable2.GetText(552516), 64, 0, 0, 0, 0, "", 0, 0, 0, 0)
 
                 Call Buttons.NextColumn()
                 Buttons_Txt(7) = Buttons.BuildTextBox(_ButtonType.TextBox_3, "TitleRight", StringTable2.GetText(552523), 64, 0, 0, 210, 0, "", 0, 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 ' Push with True again, as in case 12. The controls below repeat that Case's
                 ' second block with their own slots.
                 Call Buttons.Push(130, 110, True)
@@ -913,14 +913,14 @@ Module ControlLayouts
                 Call Buttons.NextColumn()
                 Buttons_Txt(28) = Buttons.BuildLabel(StringTable2.GetText(29083), 225, 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(29) = Buttons.BuildCheckBox(StringTable2.GetText(552571), 1, 66, 0, "", 0, 0)
                 Buttons_Txt(30) = Buttons.BuildCheckBox(StringTable2.GetText(548593), 1, 14, 0, StringTable2.GetText(552650), 0, 0)
 
                 Call Buttons.NextColumn()
                 Buttons_Txt(31) = Buttons.BuildListBox(_ButtonType.List_1, StringTable2.GetText(548667), 0, 1604, 36, 140, 270, 55, "", 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(32) = Buttons.BuildCheckBox(StringTable2.GetText(548969), 0, 67, 0, "", 0, 0)
                 Buttons_Txt(33) = Buttons.BuildCheckBox(StringTable2.GetText(549076), 0, 68, 0, "", 0, 0)
                 Buttons_Txt(34) = Buttons.BuildHeading(StringTable2.GetText(549133), 0, 0, 0)
@@ -933,16 +933,16 @@ Module ControlLayouts
                 ' Slot 36 uses 70 in the fourth argument, where case 12 uses 35.
                 Buttons_Txt(36) = Buttons.BuildListBox(_ButtonType.List_1, StringTable2.GetText(549171), 0, 1603, 70, 215, 235, 35, "", 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(37) = Buttons.BuildCheckBox(StringTable2.GetText(549199), 1, 19, 0, "", 0, 0)
                 Call Buttons.NextColumn()
                 Buttons_Txt(38) = Buttons.BuildCheckBox(StringTable2.GetText(549242), 0, 71, 300, "", 0, 0)
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(39) = Buttons.BuildCheckBox(StringTable2.GetText(549319), 1, 21, 0, "", 0, 0)
                 Call Buttons.NextColumn()
                 Buttons_Txt(40) = Buttons.BuildCheckBox(StringTable2.GetText(549366), 0, 72, 300, "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(41) = Buttons.BuildCheckBox(StringTable2.GetText(549447), 0, 73, 0, "", 0, 0)
                 Buttons_Txt(42) = Buttons.BuildCheckBox(StringTable2.GetText(552661), 0, 74, 0, StringTable2.GetText(552694), 0, 0)
 
@@ -975,19 +975,19 @@ Module ControlLayouts
                 Call Buttons.NextColumn()
                 Buttons_Txt(91) = Buttons.BuildLabelTitle(StringTable2.GetText(550160), 400, 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(1) = Buttons.BuildSingleVarBox(_ButtonType.TextBoxSingleVar_5, StringTable2.GetText(552835), StringTable2.GetText(539774), 537, 0, 0, 0, "", 0, 0, 0)
 
                 Call Buttons.NextColumn()
                 Buttons_Txt(2) = Buttons.BuildListBox(_ButtonType.List_1, "Plot1Columns", 5, 143, 538, 110, 283, 0, "", 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(3) = Buttons.BuildSingleVarBox(_ButtonType.TextBoxSingleVar_5, StringTable2.GetText(552864), StringTable2.GetText(539774), 539, 0, 0, 0, "", 0, 0, 0)
 
                 Call Buttons.NextColumn()
                 Buttons_Txt(4) = Buttons.BuildListBox(_ButtonType.List_1, "Plot2Columns", 5, 143, 538, 110, 283, 0, "", 0, 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(21) = Buttons.BuildHeading(StringTable2.GetText(527420), 0, 0, 0)
 
                 ' Two sets of five check boxes follow, in slots 8 to 12 and 13 to 17. In each set
@@ -1089,19 +1089,19 @@ Module ControlLayouts
                 Buttons_Txt(6) = Buttons.BuildCheckBox(StringTable2.GetText(553307), 1, 549, CInt(store), "", 0, 0)
                 Buttons_Txt(9) = Buttons.BuildCheckBox(StringTable2.GetText(551234), 0, 549, CInt(storeb), "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(4) = Buttons.BuildCheckBox(StringTable2.GetText(551241), 0, 549, 0, "", 0, 0)
 
                 Call Buttons.NextColumn()
                 Buttons_Txt(7) = Buttons.BuildCheckBox(StringTable2.GetText(553318), 0, 549, CInt(store), "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(5) = Buttons.BuildCheckBox(StringTable2.GetText(553333), 0, 549, 0, "", 0, 0)
 
                 Call Buttons.NextColumn()
                 Buttons_Txt(8) = Buttons.BuildCheckBox(StringTable2.GetText(553352), 1, 549, CInt(store), "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(32) = Buttons.BuildHeading(StringTable2.GetText(553369), 0, 0, 0)
                 Buttons_Txt(2) = Buttons.BuildSingleVarBox(_ButtonType.TextBoxSingleVar_5, StringTable2.GetText(526893), StringTable2.GetText(539774), 539, 0, 0, 0, "", 0, 0, 0)
                 Buttons_Txt(33) = Buttons.BuildSubHeading(StringTable2.GetText(553418), 0, 0, 0, 0)
@@ -1113,19 +1113,19 @@ Module ControlLayouts
                 Buttons_Txt(13) = Buttons.BuildCheckBox(StringTable2.GetText(553467), 1, 550, CInt(store), "", 0, 0)
                 Buttons_Txt(16) = Buttons.BuildCheckBox(StringTable2.GetText(551694), 0, 550, CInt(storeb), "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(11) = Buttons.BuildCheckBox(StringTable2.GetText(551701), 0, 550, 0, "", 0, 0)
 
                 Call Buttons.NextColumn()
                 Buttons_Txt(14) = Buttons.BuildCheckBox(StringTable2.GetText(553478), 0, 550, CInt(store), "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(12) = Buttons.BuildCheckBox(StringTable2.GetText(553493), 0, 550, 0, "", 0, 0)
 
                 Call Buttons.NextColumn()
                 Buttons_Txt(15) = Buttons.BuildCheckBox(StringTable2.GetText(553512), 1, 550, CInt(store), "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(34) = Buttons.BuildHeading(StringTable2.GetText(553529), 0, 0, 0)
                 Buttons_Txt(17) = Buttons.BuildComboBox(_ButtonType.Combo_4, StringTable2.GetText(168514), StringTable2.GetText(550485), 140, 542, 120, 0, 0, "", 0, 0, 0)
 
@@ -1176,19 +1176,19 @@ Module ControlLayouts
                 Buttons_Txt(6) = Buttons.BuildCheckBox(StringTable2.GetText(553307), 1, 560, CInt(store), "", 0, 0)
                 Buttons_Txt(9) = Buttons.BuildCheckBox(StringTable2.GetText(551234), 0, 560, CInt(storeb), "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(4) = Buttons.BuildCheckBox(StringTable2.GetText(551241), 1, 560, 0, "", 0, 0)
 
                 Call Buttons.NextColumn()
                 Buttons_Txt(7) = Buttons.BuildCheckBox(StringTable2.GetText(553318), 1, 560, CInt(store), "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(5) = Buttons.BuildCheckBox(StringTable2.GetText(553333), 0, 560, 0, "", 0, 0)
 
                 Call Buttons.NextColumn()
                 Buttons_Txt(8) = Buttons.BuildCheckBox(StringTable2.GetText(553352), 1, 560, CInt(store), "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(22) = Buttons.BuildHeading(StringTable2.GetText(553710), 0, 0, 0)
                 Buttons_Txt(2) = Buttons.BuildSingleVarBox(_ButtonType.TextBoxSingleVar_5, StringTable2.GetText(526893), StringTable2.GetText(539774), 2616, 0, 0, 0, "", 0, 0, 0)
                 Buttons_Txt(23) = Buttons.BuildSubHeading(StringTable2.GetText(553418), 0, 0, 0, 0)
@@ -1199,19 +1199,19 @@ Module ControlLayouts
                 Buttons_Txt(13) = Buttons.BuildCheckBox(StringTable2.GetText(553467), 1, 561, CInt(store), "", 0, 0)
                 Buttons_Txt(16) = Buttons.BuildCheckBox(StringTable2.GetText(551694), 0, 561, CInt(storeb), "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(11) = Buttons.BuildCheckBox(StringTable2.GetText(551701), 1, 561, 0, "", 0, 0)
 
                 Call Buttons.NextColumn()
                 Buttons_Txt(14) = Buttons.BuildCheckBox(StringTable2.GetText(553478), 1, 561, CInt(store), "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(12) = Buttons.BuildCheckBox(StringTable2.GetText(553493), 0, 561, 0, "", 0, 0)
 
                 Call Buttons.NextColumn()
                 Buttons_Txt(15) = Buttons.BuildCheckBox(StringTable2.GetText(553512), 1, 561, CInt(store), "", 0, 0)
 
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(24) = Buttons.BuildHeading(StringTable2.GetText(553757), 0, 0, 0)
 
                 ' Everything up to the next Push is built from this left edge.
@@ -1247,11 +1247,11 @@ Module ControlLayouts
                 Buttons_Txt(158) = Buttons.BuildLabelTitle(StringTable2.GetText(526893), 153, 0, 0, 0)
                 Call Buttons.NextColumn()
                 Buttons_Txt(166) = Buttons.BuildLabelTitle(StringTable2.GetText(550160), 400, 0, 0, 0)
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(1) = Buttons.BuildSingleVarBox(_ButtonType.TextBoxSingleVar_5, StringTable2.GetText(552835), StringTable2.GetText(539774), 537, 0, 0, 0, "", 0, 0, 0)
                 Call Buttons.NextColumn()
                 Buttons_Txt(2) = Buttons.BuildListBox(_ButtonType.List_1, "Plot1Columns", 5, 143, 538, 110, 283, 0, "", 0, 0, 0)
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(3) = Buttons.BuildSingleVarBox(_ButtonType.TextBoxSingleVar_5, StringTable2.GetText(552864), StringTable2.GetText(539774), 539, 0, 0, 0, "", 0, 0, 0)
 
                 Buttons_Txt(144) = Buttons.BuildHeading(StringTable2.GetText(527420), 0, 0, 0)
@@ -1267,7 +1267,7 @@ Module ControlLayouts
                 Call Buttons.NextColumn()
                 Buttons_Txt(161) = Buttons.BuildLabelTitle(StringTable2.GetText(554079), ystore, 0, 0, 0)
                 Buttons_Txt(162) = Buttons.BuildLabelTitle(StringTable2.GetText(554096), storer, 0, 0, 0)
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 ' SetColumn is called again before the second table, so both tables start from the
                 ' same column.
                 Call Buttons.SetColumn(2, 150)
@@ -1280,61 +1280,61 @@ Module ControlLayouts
                 ' the only thing that tells the rows apart.
                 Buttons_Txt(8) = Buttons.BuildTextBox(_ButtonType.TextBox_3, "Column1Width", StringTable2.GetText(5584), 556, 0, 0, ystore, 0, "", 0, 0, 0, 0)
                 Buttons_Txt(9) = Buttons.BuildTextBox(_ButtonType.TextBox_3, "Column2Width", StringTable2.GetText(28068), 557, 0, 0, storer, 0, "", 0, 0, 0, 0)
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 ' Only the first list box in the first table passes 6 in the third argument. All
                 ' other rows pass 0.
                 Buttons_Txt(10) = Buttons.BuildListBox(_ButtonType.List_1, "Table2-Var", 0, 147, 555, 0, 0, 0, StringTable2.GetText(554206), 0, 0, 0)
                 Call Buttons.NextColumn()
                 Buttons_Txt(11) = Buttons.BuildTextBox(_ButtonType.TextBox_3, "Column1Width", StringTable2.GetText(5584), 556, 0, 0, ystore, 0, "", 0, 0, 0, 0)
                 Buttons_Txt(12) = Buttons.BuildTextBox(_ButtonType.TextBox_3, "Column2Width", StringTable2.GetText(28068), 557, 0, 0, storer, 0, "", 0, 0, 0, 0)
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(13) = Buttons.BuildListBox(_ButtonType.List_1, "Table3-Var", 0, 147, 555, 0, 0, 0, StringTable2.GetText(554293), 0, 0, 0)
                 Call Buttons.NextColumn()
                 Buttons_Txt(14) = Buttons.BuildTextBox(_ButtonType.TextBox_3, "Column1Width", StringTable2.GetText(5584), 556, 0, 0, ystore, 0, "", 0, 0, 0, 0)
                 Buttons_Txt(15) = Buttons.BuildTextBox(_ButtonType.TextBox_3, "Column2Width", StringTable2.GetText(28068), 557, 0, 0, storer, 0, "", 0, 0, 0, 0)
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(16) = Buttons.BuildListBox(_ButtonType.List_1, "Table4-Var", 0, 147, 555, 0, 0, 0, StringTable2.GetText(554380), 0, 0, 0)
                 Call Buttons.NextColumn()
                 Buttons_Txt(17) = Buttons.BuildTextBox(_ButtonType.TextBox_3, "Column1Width", StringTable2.GetText(5584), 556, 0, 0, ystore, 0, "", 0, 0, 0, 0)
                 Buttons_Txt(18) = Buttons.BuildTextBox(_ButtonType.TextBox_3, "Column2Width", StringTable2.GetText(28068), 557, 0, 0, storer, 0, "", 0, 0, 0, 0)
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(19) = Buttons.BuildListBox(_ButtonType.List_1, "Table5-Var", 0, 147, 555, 0, 0, 0, StringTable2.GetText(554467), 0, 0, 0)
                 Call Buttons.NextColumn()
                 Buttons_Txt(20) = Buttons.BuildTextBox(_ButtonType.TextBox_3, "Column1Width", StringTable2.GetText(5584), 556, 0, 0, ystore, 0, "", 0, 0, 0, 0)
                 Buttons_Txt(21) = Buttons.BuildTextBox(_ButtonType.TextBox_3, "Column2Width", StringTable2.GetText(28068), 557, 0, 0, storer, 0, "", 0, 0, 0, 0)
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(6) = Buttons.BuildSubHeading(StringTable2.GetText(552993), 0, 0, 0, 0)
                 Buttons_Txt(163) = Buttons.BuildLabelTitle(StringTable2.GetText(185242), 0, 0, 0, 0)
                 Call Buttons.NextColumn()
                 Buttons_Txt(164) = Buttons.BuildLabelTitle(StringTable2.GetText(554079), ystore, 0, 0, 0)
                 Buttons_Txt(165) = Buttons.BuildLabelTitle(StringTable2.GetText(554096), storer, 0, 0, 0)
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Call Buttons.SetColumn(2, 150)
                 Buttons_Txt(22) = Buttons.BuildListBox(_ButtonType.List_1, "Table1-Var", 0, 147, 555, 0, 0, 0, StringTable2.GetText(554554), 0, 0, 0)
                 Call Buttons.NextColumn()
                 Buttons_Txt(23) = Buttons.BuildTextBox(_ButtonType.TextBox_3, "Column1Width", StringTable2.GetText(5584), 556, 0, 0, ystore, 0, "", 0, 0, 0, 0)
                 Buttons_Txt(24) = Buttons.BuildTextBox(_ButtonType.TextBox_3, "Column2Width", StringTable2.GetText(28068), 557, 0, 0, storer, 0, "", 0, 0, 0, 0)
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(25) = Buttons.BuildListBox(_ButtonType.List_1, "Table2-Var", 0, 147, 555, 0, 0, 0, StringTable2.GetText(554641), 0, 0, 0)
                 Call Buttons.NextColumn()
                 Buttons_Txt(26) = Buttons.BuildTextBox(_ButtonType.TextBox_3, "Column1Width", StringTable2.GetText(5584), 556, 0, 0, ystore, 0, "", 0, 0, 0, 0)
                 Buttons_Txt(27) = Buttons.BuildTextBox(_ButtonType.TextBox_3, "Column2Width", StringTable2.GetText(28068), 557, 0, 0, storer, 0, "", 0, 0, 0, 0)
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(28) = Buttons.BuildListBox(_ButtonType.List_1, "Table3-Var", 0, 147, 555, 0, 0, 0, StringTable2.GetText(554728), 0, 0, 0)
                 Call Buttons.NextColumn()
                 Buttons_Txt(29) = Buttons.BuildTextBox(_ButtonType.TextBox_3, "Column1Width", StringTable2.GetText(5584), 556, 0, 0, ystore, 0, "", 0, 0, 0, 0)
                 Buttons_Txt(30) = Buttons.BuildTextBox(_ButtonType.TextBox_3, "Column2Width", StringTable2.GetText(28068), 557, 0, 0, storer, 0, "", 0, 0, 0, 0)
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(31) = Buttons.BuildListBox(_ButtonType.List_1, "Table4-Var", 0, 147, 555, 0, 0, 0, StringTable2.GetText(554815), 0, 0, 0)
                 Call Buttons.NextColumn()
                 Buttons_Txt(32) = Buttons.BuildTextBox(_ButtonType.TextBox_3, "Column1Width", StringTable2.GetText(5584), 556, 0, 0, ystore, 0, "", 0, 0, 0, 0)
                 Buttons_Txt(33) = Buttons.BuildTextBox(_ButtonType.TextBox_3, "Column2Width", StringTable2.GetText(28068), 557, 0, 0, storer, 0, "", 0, 0, 0, 0)
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
                 Buttons_Txt(34) = Buttons.BuildListBox(_ButtonType.List_1, "Table5-Var", 0, 147, 555, 0, 0, 0, StringTable2.GetText(554902), 0, 0, 0)
                 Call Buttons.NextColumn()
                 Buttons_Txt(35) = Buttons.BuildTextBox(_ButtonType.TextBox_3, "Column1Width", StringTable2.GetText(5584), 556, 0, 0, ystore, 0, "", 0, 0, 0, 0)
                 Buttons_Txt(36) = Buttons.BuildTextBox(_ButtonType.TextBox_3, "Column2Width", StringTable2.GetText(28068), 557, 0, 0, storer, 0, "", 0, 0, 0, 0)
-                Call Buttons.NextRow()
+                Call Buttons.NextLine()
 
                 ' The same block, with the same slots, as in cases 13 and 17.
                 Call Buttons.Push(105, 120)

@@ -52,13 +52,13 @@ Module PlotPageBuilder
                 ' columnA goes into the same argument position that the axis combos below fill
                 ' with columnB.
                 theButtons(20) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(644215), StringTable2.GetText(547988), 1406, 1630, 0, 0, columnA, "", 0, 0, 0)
-                ' Here each ShowLine is followed by one control and then a ShowVerticalAxis. Keep
+                ' Here each BeginRow is followed by one control and then a EndRow. Keep
                 ' these three together when moving or removing a control.
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 ' columnA + 200 = 335. This value and the 30 after it appear again in slot 3's
                 ' combo below.
                 theButtons(21) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(295723), StringTable2.GetText(20303), 1407, 1631, 0, columnA + 200, 30, "", 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 theButtons(55) = tempVar.BuildSubHeading(StringTable2.GetText(644252), 0, 0, 0, 0)
                 ' Slots 15, 16 and 14 all take columnB (215). Slots 15 and 16 also share the first
                 ' id 1403 and the text 550403.
@@ -71,9 +71,9 @@ Module PlotPageBuilder
                 theButtons(12) = tempVar.BuildSubHeading(StringTable2.GetText(644696), 0, 0, 0, 0)
                 theButtons(8) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(491459), StringTable2.GetText(644729), 1401, 1626, 400, 0, 0, "", 0, 0, 0)
                 theButtons(2) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(644778), StringTable2.GetText(552791), 1396, 1620, 0, 0, 0, "", 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 theButtons(3) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(295723), StringTable2.GetText(20294), 1397, 1621, 0, columnA + 200, 30, "", 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 theButtons(4) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(492597), StringTable2.GetText(100855), 1398, 1622, 0, 0, 0, "", 0, 0, 0)
 
                 ' This Push passes two arguments, without the True used by the first Push.
@@ -84,9 +84,9 @@ Module PlotPageBuilder
                 theButtons(23) = tempVar.BuildCheckBox(StringTable2.GetText(644878), 1, 1635, 0, "", 0, 0)
                 theButtons(36) = tempVar.BuildHeading(StringTable2.GetText(552530), 0, 0, 0)
                 theButtons(40) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(548435), StringTable2.GetText(5746), 1602, 1636, 60, 0, 118, "", 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 theButtons(39) = tempVar.BuildLabel(StringTable2.GetText(29083), 215, 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 tempVar.Push(140, 110)
                 theButtons(45) = tempVar.BuildHeading(StringTable2.GetText(541366), 0, 0, 0)
                 theButtons(46) = tempVar.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(544291), 0, 5, 278, 0, 0, 0, "", 0, 0, 0)
@@ -98,7 +98,7 @@ Module PlotPageBuilder
                 theButtons(33) = tempVar.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(644921), 6, 1607, 76, 120, 0, 0, "", 0, 0, 0)
                 theButtons(34) = tempVar.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(544476), 6, 1607, 76, 120, 0, 0, "", 0, 0, 0)
                 tempVar.Push(115, 110)
-                tempVar.NewLine()
+                tempVar.NextLine()
                 theButtons(44) = tempVar.BuildHeading(StringTable2.GetText(541470), 0, 0, 0)
 
                 tempVar.NewTable()
@@ -168,9 +168,9 @@ Module PlotPageBuilder
                 theButtons(19) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(644125), StringTable2.GetText(28068), 1405, 1637, 0, 0, 0, "", 0, 0, 0)
                 theButtons(13) = tempVar.BuildHeading(StringTable2.GetText(644146), 0, 0, 0)
                 theButtons(20) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(644215), StringTable2.GetText(547988), 1406, 1630, 0, 0, columnB, "", 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 theButtons(21) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(295723), StringTable2.GetText(20303), 1407, 1631, 0, columnB + 200, 30, "", 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 theButtons(55) = tempVar.BuildSubHeading(StringTable2.GetText(644252), 0, 0, 0, 0)
                 theButtons(15) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(644323), StringTable2.GetText(550403), 1403, 1628, 0, 0, columnC, "", 0, 0, 0)
                 theButtons(16) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(644380), StringTable2.GetText(550403), 1403, 1629, 0, 0, columnC, "", 0, 0, 0)
@@ -181,9 +181,9 @@ Module PlotPageBuilder
                 theButtons(12) = tempVar.BuildSubHeading(StringTable2.GetText(644696), 0, 0, 0, 0)
                 theButtons(8) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(491459), StringTable2.GetText(644729), 1401, 1626, 400, 0, 0, "", 0, 0, 0)
                 theButtons(2) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(644778), StringTable2.GetText(552791), 1396, 1620, 0, 0, 0, "", 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 theButtons(3) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(295723), StringTable2.GetText(20294), 1397, 1621, 0, columnB + 200, 30, "", 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 theButtons(4) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(492597), StringTable2.GetText(100855), 1398, 1622, 0, 0, 0, "", 0, 0, 0)
 
                 tempVar.Push(110, 110)
@@ -193,9 +193,9 @@ Module PlotPageBuilder
                 theButtons(23) = tempVar.BuildCheckBox(StringTable2.GetText(644878), 1, 1635, 0, "", 0, 0)
                 theButtons(36) = tempVar.BuildHeading(StringTable2.GetText(552530), 0, 0, 0)
                 theButtons(40) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(548435), StringTable2.GetText(5746), 1602, 1636, 60, 0, 118, "", 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 theButtons(39) = tempVar.BuildLabel(StringTable2.GetText(29083), 215, 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 tempVar.Push(140, 110)
                 theButtons(45) = tempVar.BuildHeading(StringTable2.GetText(541366), 0, 0, 0)
                 theButtons(46) = tempVar.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(544291), 0, 5, 278, 0, 0, 0, "", 0, 0, 0)
@@ -207,7 +207,7 @@ Module PlotPageBuilder
                 theButtons(33) = tempVar.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(644921), 6, 1607, 76, 120, 0, 0, "", 0, 0, 0)
                 theButtons(34) = tempVar.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(544476), 6, 1607, 76, 120, 0, 0, "", 0, 0, 0)
                 tempVar.Push(115, 110)
-                tempVar.NewLine()
+                tempVar.NextLine()
                 theButtons(44) = tempVar.BuildHeading(StringTable2.GetText(541470), 0, 0, 0)
 
                 tempVar.NewTable()
@@ -265,9 +265,9 @@ Module PlotPageBuilder
                 theButtons(19) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(644125), StringTable2.GetText(28068), 1405, 1637, 0, 0, 0, "", 0, 0, 0)
                 theButtons(13) = tempVar.BuildHeading(StringTable2.GetText(644146), 0, 0, 0)
                 theButtons(20) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(644215), StringTable2.GetText(547988), 1406, 1630, 0, 0, columnB, "", 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 theButtons(21) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(295723), StringTable2.GetText(20303), 1407, 1631, 0, columnB + 200, 30, "", 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 theButtons(55) = tempVar.BuildSubHeading(StringTable2.GetText(644252), 0, 0, 0, 0)
                 theButtons(15) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(644323), StringTable2.GetText(550403), 1403, 1628, 0, 0, columnC, "", 0, 0, 0)
                 theButtons(16) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(644380), StringTable2.GetText(550403), 1403, 1629, 0, 0, columnC, "", 0, 0, 0)
@@ -278,9 +278,9 @@ Module PlotPageBuilder
                 theButtons(12) = tempVar.BuildSubHeading(StringTable2.GetText(644696), 0, 0, 0, 0)
                 theButtons(8) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(491459), StringTable2.GetText(644729), 1401, 1626, 400, 0, 0, "", 0, 0, 0)
                 theButtons(2) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(644778), StringTable2.GetText(552791), 1396, 1620, 0, 0, 0, "", 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 theButtons(3) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(295723), StringTable2.GetText(20294), 1397, 1621, 0, columnB + 200, 30, "", 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 theButtons(4) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(492597), StringTable2.GetText(100855), 1398, 1622, 0, 0, 0, "", 0, 0, 0)
 
                 ' This Push includes True, unlike the same Push in cases 300 and 301.
@@ -291,9 +291,9 @@ Module PlotPageBuilder
                 theButtons(23) = tempVar.BuildCheckBox(StringTable2.GetText(644878), 1, 1635, 0, "", 0, 0)
                 theButtons(36) = tempVar.BuildHeading(StringTable2.GetText(552530), 0, 0, 0)
                 theButtons(40) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(548435), StringTable2.GetText(5746), 1602, 1636, 60, 0, 118, "", 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 theButtons(39) = tempVar.BuildLabel(StringTable2.GetText(29083), 215, 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 tempVar.Push(140, 110)
                 theButtons(45) = tempVar.BuildHeading(StringTable2.GetText(541366), 0, 0, 0)
                 theButtons(46) = tempVar.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(544291), 0, 5, 278, 0, 0, 0, "", 0, 0, 0)
@@ -305,7 +305,7 @@ Module PlotPageBuilder
                 theButtons(33) = tempVar.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(644921), 6, 1607, 76, 120, 0, 0, "", 0, 0, 0)
                 theButtons(34) = tempVar.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(544476), 6, 1607, 76, 120, 0, 0, "", 0, 0, 0)
                 tempVar.Push(115, 110)
-                tempVar.NewLine()
+                tempVar.NextLine()
                 theButtons(44) = tempVar.BuildHeading(StringTable2.GetText(541470), 0, 0, 0)
 
                 tempVar.NewTable()
@@ -369,9 +369,9 @@ Module PlotPageBuilder
                 ' The combo passes 90 and 130. The two combos in slots 70 and 149 below pass the
                 ' same pair.
                 theButtons(142) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(548435), StringTable2.GetText(5746), 1602, 1645, 90, 0, 130, "", 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 theButtons(143) = tempVar.BuildLabel(StringTable2.GetText(29083), 257, 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 ' Slots 70 and 149 share the first id 9 and the text 540441 but have different
                 ' second ids (1646 and 54).
                 theButtons(70) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(540418), StringTable2.GetText(540441), 9, 1646, 90, 0, 130, "", 0, 0, 0)
@@ -443,59 +443,59 @@ Module PlotPageBuilder
                 theButtons(55) = tempVar.BuildSubHeading(StringTable2.GetText(648664), 0, 0, 0, 0)
                 str = tempVar.FormatRange(StringTable2.GetText(648735), "")
                 theButtons(19) = tempVar.BuildCheckBox(StringTable2.GetText(648788), 1, 2225, 0, str, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 ' This combo passes 100, 265 and 115, while the paired combos in the table below
                 ' pass 100, 322 and 1.
                 theButtons(20) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(648841), StringTable2.GetText(20309), 1515, 2226, 100, 265, 115, "", 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 ' The three label titles are a header row. The second and third pass 100 and 320
                 ' in the argument where the first passes 0.
                 theButtons(40) = tempVar.BuildLabelTitle(StringTable2.GetText(648876), 0, 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 theButtons(41) = tempVar.BuildLabelTitle(StringTable2.GetText(31435), 100, 0, 0, 0)
                 theButtons(42) = tempVar.BuildLabelTitle(StringTable2.GetText(64366), 320, 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 ' The column widths are set once, here, before the eight combo pairs that follow.
                 tempVar.SetColumnWidths(58, 200)
                 ' Slots 3 to 18 form eight rows. Each odd slot is a labelled combo with ids 1516
                 ' and 2227. The following even slot is an unlabelled combo with ids 1517 and 2228,
-                ' placed between ShowLine and ShowVerticalAxis. Adding a row means taking two
+                ' placed between BeginRow and EndRow. Adding a row means taking two
                 ' consecutive slots.
                 theButtons(3) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(28068), StringTable2.GetText(2624), 1516, 2227, 0, 0, 0, "", 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 ' An empty label text is passed. The row's label comes from the odd-slot combo
                 ' above it.
                 theButtons(4) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, "", StringTable2.GetText(20309), 1517, 2228, 100, 322, 1, "", 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 theButtons(5) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(20294), StringTable2.GetText(2604), 1516, 2227, 0, 0, 0, "", 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 theButtons(6) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, "", StringTable2.GetText(20309), 1517, 2228, 100, 322, 1, "", 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 theButtons(7) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(20300), StringTable2.GetText(2584), 1516, 2227, 0, 0, 0, "", 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 theButtons(8) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, "", StringTable2.GetText(20309), 1517, 2228, 100, 322, 1, "", 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 theButtons(9) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(28071), StringTable2.GetText(2547), 1516, 2227, 0, 0, 0, "", 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 theButtons(10) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, "", StringTable2.GetText(20309), 1517, 2228, 100, 322, 1, "", 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 theButtons(11) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(20303), StringTable2.GetText(276859), 1516, 2227, 0, 0, 0, "", 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 theButtons(12) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, "", StringTable2.GetText(20309), 1517, 2228, 100, 322, 1, "", 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 theButtons(13) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(28074), StringTable2.GetText(171800), 1516, 2227, 0, 0, 0, "", 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 theButtons(14) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, "", StringTable2.GetText(20309), 1517, 2228, 100, 322, 1, "", 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 theButtons(15) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(28077), StringTable2.GetText(171794), 1516, 2227, 0, 0, 0, "", 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 theButtons(16) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, "", StringTable2.GetText(20309), 1517, 2228, 100, 322, 1, "", 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 theButtons(17) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(20306), StringTable2.GetText(513505), 1516, 2227, 0, 0, 0, "", 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 theButtons(18) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, "", StringTable2.GetText(20309), 1517, 2228, 100, 322, 1, "", 0, 0, 0)
-                tempVar.ShowVerticalAxis()
-                ' This Push follows the last ShowVerticalAxis, so the table of pairs is closed
+                tempVar.EndRow()
+                ' This Push follows the last EndRow, so the table of pairs is closed
                 ' before the output block starts.
                 tempVar.Push(186, 200)
                 theButtons(62) = tempVar.BuildHeading(StringTable2.GetText(559492), 0, 0, 0)
@@ -589,11 +589,11 @@ Module PlotPageBuilder
                 theButtons(137) = tempVar.BuildHeading(StringTable2.GetText(544322), 0, 0, 0)
                 tempVar.NewTable()
                 theButtons(45) = tempVar.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(596229), 4, 1607, 190, 0, 0, 0, "", 0, 0, 0)
-                tempVar.ShowLine()
-                ' The check box passes 300 as its column, between the ShowLine and
-                ' ShowVerticalAxis around it.
+                tempVar.BeginRow()
+                ' The check box passes 300 as its column, between the BeginRow and
+                ' EndRow around it.
                 theButtons(43) = tempVar.BuildCheckBox(StringTable2.GetText(614660), 1, 483, 300, "", 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 theButtons(47) = tempVar.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(544476), 6, 1607, 190, 0, 0, 0, "", 0, 0, 0)
                 theButtons(49) = tempVar.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(544457), 7, 1607, 190, 0, 0, 0, "", 0, 0, 0)
                 tempVar.Push(165, 80, True)
@@ -627,15 +627,15 @@ Module PlotPageBuilder
                 theButtons(109) = tempVar.BuildHeading(StringTable2.GetText(527551), 0, 0, 0)
                 theButtons(149) = tempVar.BuildLabelTitle(StringTable2.GetText(550160), wid, 0, 0, 0)
                 theButtons(1) = tempVar.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, StringTable2.GetText(650111), StringTable2.GetText(539774), 1898, 0, 0, 0, "", 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 ' Both lists use wid as a column and 2 in the next argument. They repeat the ids
                 ' 143 and 538.
                 theButtons(2) = tempVar.BuildList(Enums._ButtonType.List_1, "", 5, 143, 538, hgt, wid, 2, "", 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 theButtons(3) = tempVar.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, StringTable2.GetText(650148), StringTable2.GetText(539774), 1899, 0, 0, 0, "", 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 theButtons(4) = tempVar.BuildList(Enums._ButtonType.List_1, "", 5, 143, 538, hgt, wid, 2, "", 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 theButtons(95) = tempVar.FormatVertSpacer(10)
                 theButtons(91) = tempVar.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, StringTable2.GetText(542257), StringTable2.GetText(539869), 140, 0, 0, 0, "", 0, 0, 0)
                 theButtons(92) = tempVar.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, StringTable2.GetText(576110), StringTable2.GetText(539869), 1808, 0, 0, 0, "", 0, 0, 0)
@@ -651,7 +651,7 @@ Module PlotPageBuilder
                 wid = 160
                 tempVar.SetColumnWidths(2, hgt)
                 theButtons(32) = tempVar.BuildLabelTitle(StringTable2.GetText(172198), 0, 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 ' row1 is 90. column2 is 115, column3 is 220, column4 is 358 and column5 is 503.
                 Dim row1 As Integer = 90
                 Dim column2 As Integer = 115
@@ -659,25 +659,25 @@ Module PlotPageBuilder
                 Dim column4 As Integer = column3 + 138
                 Dim column5 As Integer = column4 + 145
                 theButtons(31) = tempVar.BuildLabelTitle(StringTable2.GetText(552124), column2, 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 ' Two rows follow, started by the combos in slots 112 and 114. Each row is a list
                 ' and three combos on row1 at column2 to column5, with the same ids in both rows.
                 ' Adding a third row needs four new slots.
                 theButtons(112) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, "", StringTable2.GetText(650284), 1427, 1647, 0, 0, 0, "", 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 ' The list passes 2 after column2, just as the list in slot 2 passes 2 after wid.
                 theButtons(151) = tempVar.BuildList(Enums._ButtonType.List_1, "", 0, 1429, 1655, row1, column2, 2, StringTable2.GetText(650293), 0, 0, 0)
                 theButtons(152) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(19281), StringTable2.GetText(650326), 1430, 1650, row1, column3, 40, "", 0, 0, 0)
                 theButtons(153) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(416660), StringTable2.GetText(269294), 1432, 1651, row1, column4, 45, "", 0, 0, 0)
                 theButtons(154) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(19339), StringTable2.GetText(650335), 1431, 1652, row1, column5, 40, "", 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 theButtons(114) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, "", StringTable2.GetText(650342), 1428, 1648, 0, 0, 0, "", 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 theButtons(155) = tempVar.BuildList(Enums._ButtonType.List_1, "", 0, 1429, 1655, row1, column2, 2, StringTable2.GetText(650347), 0, 0, 0)
                 theButtons(156) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(19281), StringTable2.GetText(650326), 1430, 1650, row1, column3, 40, "", 0, 0, 0)
                 theButtons(157) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(416660), StringTable2.GetText(269294), 1432, 1651, row1, column4, 45, "", 0, 0, 0)
                 theButtons(158) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(19339), StringTable2.GetText(650335), 1431, 1652, row1, column5, 40, "", 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 theButtons(111) = tempVar.BuildHeading(StringTable2.GetText(603955), 0, 0, 0)
                 theButtons(69) = tempVar.BuildCheckBox(StringTable2.GetText(548682), 0, 1566, 0, "", 0, 0)
                 theButtons(45) = tempVar.BuildCheckBox(StringTable2.GetText(623489), 0, 1577, 0, "", 0, 0)
@@ -814,9 +814,9 @@ Module PlotPageBuilder
                 tempVar.SetIndent(262)
                 theButtons(51) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(651141), StringTable2.GetText(651218), 1435, 770, 90, 0, 0, "", 0, 0, 0)
                 theButtons(53) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(651227), StringTable2.GetText(5746), 1602, 771, 90, 0, 0, "", 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 theButtons(54) = tempVar.BuildLabel(StringTable2.GetText(29083), offset + 136, 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 theButtons(30) = tempVar.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(651310), 0, 1438, 773, 270, 0, 0, "", 0, 0, 0)
                 theButtons(31) = tempVar.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(651379), 0, 1439, 772, 270, 0, 0, "", 0, 0, 0)
                 tempVar.Push(110, 110, True)
@@ -885,7 +885,7 @@ Module PlotPageBuilder
                 ' Position is raised by 11 and Adjustment lowered by 11, so their sum stays the
                 ' same. For example, 150 and 225 become 161 and 214.
                 theButtons(4) = tempVar.BuildList(Enums._ButtonType.List_1, "", 0, 1522, 2249, 208, tempVar.Position + 11, tempVar.Adjustment - 11, StringTable2.GetText(652111), 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
 
                 theButtons(201) = tempVar.BuildLabel(StringTable2.GetText(180058), 398, 0, 0, 0)
                 ' The three text boxes in slots 5, 6 and 7 use the ids 2250, 2251 and 2252. The
@@ -893,7 +893,7 @@ Module PlotPageBuilder
                 theButtons(5) = tempVar.BuildTextBox(Enums._ButtonType.TextBox_3, "", StringTable2.GetText(28068), 2250, 0, 90, 265, 0, "", 0, 0, 0, 0)
                 theButtons(6) = tempVar.BuildTextBox(Enums._ButtonType.TextBox_3, "", StringTable2.GetText(28068), 2251, 0, 90, 265, 0, "", 0, 0, 0, 0)
                 theButtons(7) = tempVar.BuildTextBox(Enums._ButtonType.TextBox_3, "", StringTable2.GetText(100841), 2252, 0, 90, 265, 0, "", 0, 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 theButtons(190) = tempVar.FormatVertSpacer(10)
                 theButtons(2) = tempVar.BuildMultiLineBox(Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable2.GetText(564461), StringTable2.GetText(543369), 2253, 2, 320, 0, 0, "", 0, 0)
                 theButtons(3) = tempVar.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, StringTable2.GetText(562285), StringTable2.GetText(539774), 2255, 200, 0, 0, "", 0, 0, 0)
@@ -904,14 +904,14 @@ Module PlotPageBuilder
                 theButtons(11) = tempVar.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(652167), 0, 1527, 2248, 320, 0, 0, StringTable2.GetText(652208), 0, 0, 0)
 
                 theButtons(14) = tempVar.BuildList(Enums._ButtonType.List_1, "", 0, 1522, 2249, 208, 0, 0, StringTable2.GetText(652241), 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
 
                 theButtons(203) = tempVar.BuildLabel(StringTable2.GetText(180058), 398, 0, 0, 0)
 
                 theButtons(15) = tempVar.BuildTextBox(Enums._ButtonType.TextBox_3, "", StringTable2.GetText(28068), 2250, 0, 90, 265, 0, "", 0, 0, 0, 0)
                 theButtons(16) = tempVar.BuildTextBox(Enums._ButtonType.TextBox_3, "", StringTable2.GetText(28068), 2251, 0, 90, 265, 0, "", 0, 0, 0, 0)
                 theButtons(17) = tempVar.BuildTextBox(Enums._ButtonType.TextBox_3, "", StringTable2.GetText(100841), 2252, 0, 90, 265, 0, "", 0, 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 theButtons(191) = tempVar.FormatVertSpacer(10)
                 theButtons(12) = tempVar.BuildMultiLineBox(Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable2.GetText(564486), StringTable2.GetText(543369), 2254, 2, 320, 0, 0, "", 0, 0)
                 theButtons(13) = tempVar.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, StringTable2.GetText(562308), StringTable2.GetText(539774), 2256, 200, 0, 0, "", 0, 0, 0)
@@ -926,14 +926,14 @@ Module PlotPageBuilder
                 theButtons(30) = tempVar.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(652288), 0, 1526, 2258, 90, 0, 0, StringTable2.GetText(652335), 0, 0, 0)
 
                 theButtons(206) = tempVar.BuildLabel(StringTable2.GetText(652354), 0, 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 theButtons(207) = tempVar.BuildLabel(StringTable2.GetText(652417), 242, 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 theButtons(32) = tempVar.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(652436), 1, 1525, 2259, 90, 0, 0, "", 0, 0, 0)
                 theButtons(43) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(548435), StringTable2.GetText(5746), 1602, 2260, 90, 0, 0, "", 0, 0, 0)
-                tempVar.ShowLine()
+                tempVar.BeginRow()
                 theButtons(223) = tempVar.BuildLabel(StringTable2.GetText(29083), 335, 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 theButtons(34) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(542568), StringTable2.GetText(5766), 129, 2261, 90, 0, 0, "", 0, 0, 0)
                 theButtons(35) = tempVar.BuildCombo(Enums._ButtonType.Combo_4, StringTable2.GetText(605745), StringTable2.GetText(576620), 140, 2262, 90, 0, 0, "", 0, 0, 0)
                 tempVar.Push(115, 110)
@@ -1008,7 +1008,7 @@ Module PlotPageBuilder
                 tempVar.EndSpine()
                 theButtons(241) = tempVar.BuildHeading(StringTable2.GetText(653222), 0, 0, 0)
                 tempVar.NewTable()
-                tempVar.NewLine()
+                tempVar.NextLine()
                 theButtons(107) = tempVar.BuildCheckBox(StringTable2.GetText(81228), 1, 226, 0, StringTable2.GetText(653273), 0, 0)
                 ' The index 109 goes to Plot with the array. Slot 109 is not assigned elsewhere in
                 ' this case.
@@ -1074,11 +1074,11 @@ Module PlotPageBuilder
 
                 theButtons(1) = tempVar.BuildMultiLineBox(Enums._ButtonType.TextBoxVarsMultiLine_0, StringTable2.GetText(573239), StringTable2.GetText(539593), 1226, 3, 435, 0, 0, "", 0, 0)
                 theButtons(2) = tempVar.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, StringTable2.GetText(545668), StringTable2.GetText(539869), 704, 200, 0, 0, "", 0, 0, 0)
-                tempVar.ShowLine()
-                ' The list passes 390 as its column, between the ShowLine and ShowVerticalAxis
+                tempVar.BeginRow()
+                ' The list passes 390 as its column, between the BeginRow and EndRow
                 ' around it.
                 theButtons(3) = tempVar.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(578233), 1, 73, 705, 0, 390, 0, "", 0, 0, 0)
-                tempVar.ShowVerticalAxis()
+                tempVar.EndRow()
                 theButtons(9) = tempVar.BuildHeading(StringTable2.GetText(578268), 0, 0, 0)
                 theButtons(4) = tempVar.BuildList(Enums._ButtonType.List_1, StringTable2.GetText(544291), 0, 5, 278, 0, 0, 0, "", 0, 0, 0)
                 theButtons(10) = tempVar.BuildHeading(StringTable2.GetText(578297), 0, 0, 0)
