@@ -258,5 +258,33 @@ Partial Public NotInheritable Class PanelFrm
             Next
         End If
     End Sub
+
+    ' The form's events.
+
+    Private Sub PanelFrm_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
+        ' The active tab's button (DefaultButton, set by TabButton_MouseDown) takes the focus back.
+        If EventsEnabled Then DefaultButton.Focus()
+    End Sub
+
+    Private Sub PanelFrm_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+        ' UpdateDisplay does nothing until IsInitialized is set.
+        IsInitialized = True
+        UpdateControlVisibility()
+    End Sub
+
+    Private Sub PanelFrm_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+        If Not IsInitialized Then Exit Sub
+        If Not (MyBase.WindowState = FormWindowState.Minimized) Then UpdateControlVisibility()
+    End Sub
+
+    Private Sub PanelFrm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        ' Saves what HandleFormLoad reads back: the form size, the side panel, the options panel and
+        ' the splitter position.
+        DpiScaler.UnloadForm(Me)
+        DpiScaler.SaveSetting(DpiScaler.ConfigScope.CurrentUser, Me.Name, StringTable2.GetText(264632), ModeFlagB.ToString, True)
+        DpiScaler.SaveSetting(DpiScaler.ConfigScope.CurrentUser, Me.Name, StringTable2.GetText(399675), ModeFlagD.ToString, True)
+        DpiScaler.SaveSetting(DpiScaler.ConfigScope.CurrentUser, Me.Name, StringTable2.GetText(399642), CStr(Me.SplitContainerNC1.SplitterDistance), True)
+    End Sub
+
 End Class
 End Namespace

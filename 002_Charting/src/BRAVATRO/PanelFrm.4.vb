@@ -314,6 +314,36 @@ Partial Public NotInheritable Class PanelFrm
         End With
     End Sub
 
+    ' The handlers Panel_Init joins to the layout panels and the tab buttons.
+
+    Private Sub LayoutPanel_Click(ByVal sender As Object, ByVal e As EventArgs)
+        ' A click on the empty page takes the focus, so an edited input is validated.
+        CType(sender, Control).Focus()
+    End Sub
+
+    Private Sub TabButton_MouseEnter(ByVal sender As Object, ByVal e As EventArgs)
+        Dim button As Integer = Array.IndexOf(TabButton1, sender)
+        If button <= 0 OrElse button = ActiveTabIndex Then Exit Sub
+        TabButtonPanel1(button).BackColor = Color.Gainsboro
+        TabButtonPanel1(button).BackColor2 = Color.Gainsboro
+    End Sub
+
+    Private Sub TabButton_MouseLeave(ByVal sender As Object, ByVal e As EventArgs)
+        Dim button As Integer = Array.IndexOf(TabButton1, sender)
+        If button <= 0 OrElse button = ActiveTabIndex Then Exit Sub
+        TabButtonPanel1(button).BackColor = Color.Transparent
+        TabButtonPanel1(button).BackColor2 = Color.Transparent
+    End Sub
+
+    Private Sub TabButton_GotFocus(ByVal sender As Object, ByVal e As EventArgs)
+        Dim btn As Control = CType(sender, Control)
+        btn.Font = New Drawing.Font(btn.Font, btn.Font.Style Or FontStyle.Underline)
+    End Sub
+
+    Private Sub TabButton_LostFocus(ByVal sender As Object, ByVal e As EventArgs)
+        Dim btn As Control = CType(sender, Control)
+        btn.Font = New Drawing.Font(btn.Font, btn.Font.Style And Not FontStyle.Underline)
+    End Sub
 
 End Class
 End Namespace

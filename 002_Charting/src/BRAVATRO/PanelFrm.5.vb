@@ -945,6 +945,10 @@ Partial Public NotInheritable Class PanelFrm
         End If
     End Sub
 
+    ' The Calculate menu (InitializeMenus joins it) runs the procedure.
+    Private Sub OnCalculateMenuClick(ByVal sender As Object, ByVal e As EventArgs)
+        RunProcedure()
+    End Sub
 
 End Class
 End Namespace

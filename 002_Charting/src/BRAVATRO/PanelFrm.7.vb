@@ -315,5 +315,12 @@ Partial Public NotInheritable Class PanelFrm
         ToolTipHelper.RefreshToolTip(MainToolTip, SidePanelPinButton, If(ShowPanel, StringTable2.GetText(267680), StringTable2.GetText(267645)))
     End Sub
 
+    ' Joined by InitializeHelpButtons to each help button.
+    Private Sub OnHelpButtonMouseEnter(ByVal sender As Object, ByVal e As EventArgs)
+        ' A help button without its own tooltip shows its text.
+        Dim btn As Control = CType(sender, Control)
+        If MainToolTip.GetToolTip(btn) = "" Then MainToolTip.SetToolTip(btn, btn.Text)
+    End Sub
+
 End Class
 End Namespace
