@@ -404,5 +404,16 @@ Partial Public NotInheritable Class PanelFrm
 
 #End Region
 
+    ''' <summary>
+    ''' Writes the check state of the list of field Row into its record (BuildCheckedListValue's
+    ''' item string). While ResizeFlag is set (a tick-all or untick-all loop) nothing is written;
+    ''' the loop calls this once when it ends.
+    ''' </summary>
+    Private Sub CheckedListbox1_SelectedIndexChanged(ByVal Row As Integer)
+        If Not ResizeFlag Then
+            Records(Row).Text(0) = BuildCheckedListValue(Row)
+        End If
+    End Sub
+
 End Class
 End Namespace

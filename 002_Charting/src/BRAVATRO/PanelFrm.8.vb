@@ -406,5 +406,11 @@ Partial Public NotInheritable Class PanelFrm
         End Select
 
     End Sub
+
+    ''' <summary>The program's main window (the data grid), whose font the tab buttons take.</summary>
+    Private Function GetMainForm() As GridForm
+        Return Charting.AppContext.ChartFormFactory.GetMainForm()
+    End Function
+
 End Class
 End Namespace
