@@ -111,7 +111,7 @@ Partial Module ButtonFactory
             End Select
             Return kind
         End Function
-        Function BuildPlotCommand(text As String, firstValue As Integer, secondValue As Integer, identifier As Integer, tag As String, widthText As String, offsetText As String, heightText As String, textIndex As Integer) As String
+        Function BuildPlotCommand(text As String, firstValue As Integer, secondValue As Integer, identifier As Integer, tag As String, widthText As String, offsetText As String, Optional heightText As String = "0", Optional textIndex As Integer = 0) As String
 
             Dim defaultHeight As Integer = 50
 

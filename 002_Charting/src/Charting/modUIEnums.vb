@@ -77,7 +77,7 @@ Partial Public Structure LayoutState
                     For c2 As Int32 = 1 To exclusionCount
                         If fields(c1) = excluded(c2) Then convert = False
                     Next
-                    If convert And IsNumeric(fields(c1)) And fields(c1) <> StringTable2.GetText(5584) Then
+                    If convert And Information.IsNumeric(fields(c1)) And fields(c1) <> StringTable2.GetText(5584) Then
                         ' CInt rounds half to even and throws OverflowException outside Int32,
                         ' e.g. "-2.5" gives 2.
                         result &= StringTable2.GetText(171998) & Math.Abs(CInt(fields(c1)))
