@@ -101,7 +101,7 @@ Module ProbPlotDialogs
             items(16) = layout.BuildHeading(StringTable2.GetText(554056), 0, 0, 0)
             ' Slot 11 is passed along with the array here. The all-distribution layout instead
             ' puts a spacer in slot 11, so the two layouts do not share that slot's meaning.
-            items(9) = layout.BuildProbPlotOption(subType, 11, items, 0, 1)
+            items(9) = layout.BuildProbabilityPlot(subType, 11, items, 0, 1)
         End If
 
         items(17) = layout.BuildHeading(StringTable2.GetText(574935), 0, 0, 0)
