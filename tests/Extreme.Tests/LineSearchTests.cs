@@ -27,8 +27,11 @@ public class LineSearchTests
         // f(0), f'(0) and f(1) has its minimum at 0.1, which meets the Armijo condition.
         var search = new BacktrackingLineSearch(null);
         search.ObjectiveFunction = a => (a - 0.1) * (a - 0.1);
-        search.DerivativeOfObjectiveFunction = a => 2 * (a - 0.1);
+        double lastDerivativeAt = double.NaN;
+        search.DerivativeOfObjectiveFunction = a => { lastDerivativeAt = a; return 2 * (a - 0.1); };
         Assert.Equal(0.1, search.FindExtremum(), 12);
         Assert.Equal(AlgorithmStatus.Converged, search.Status);
+        // The derivative is taken last at the accepted step, so the optimizer's gradient is there.
+        Assert.Equal(0.1, lastDerivativeAt, 12);
     }
 }

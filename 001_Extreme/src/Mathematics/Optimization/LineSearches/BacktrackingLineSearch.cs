@@ -56,6 +56,9 @@ namespace Extreme.Mathematics.Optimization.LineSearches
             {
                 O.Center = step;
                 O.CenterValue = value;
+                // The derivative at the accepted step leaves the owner's gradient at the new point.
+                if (!double.IsNaN(initialSlope))
+                    EvaluateDerivative(step);
                 ReportSuccess(step, 0.0);
                 return;
             }
