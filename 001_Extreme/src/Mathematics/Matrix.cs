@@ -753,6 +753,19 @@ namespace Extreme.Mathematics
         }
 
         /// <summary>
+        /// A vector with <paramref name="function"/> applied to each column.
+        /// </summary>
+        public DenseVector ApplyToColumns(Func<Vector, double> function)
+        {
+            if (function == null)
+                throw new ArgumentNullException("function");
+            DenseVector result = Vector.Create(columnCount);
+            for (int j = 0; j < columnCount; j++)
+                result[j] = function(GetColumn(j));
+            return result;
+        }
+
+        /// <summary>
         /// The difference of two matrices of the same size, element by element.
         /// </summary>
         public static DenseMatrix operator -(Matrix left, Matrix right)

@@ -359,6 +359,17 @@ namespace Extreme.Statistics
                 array[index + i] = this[i];
         }
 
+        /// <summary>Copies the values, in order, into <paramref name="vector"/>.</summary>
+        public void CopyTo(Extreme.Mathematics.Vector vector)
+        {
+            if (ReferenceEquals(vector, null))
+                throw new ArgumentNullException("vector");
+            if (vector.Length < Length)
+                throw new ArgumentException("vector");
+            for (int i = 0; i < Length; i++)
+                vector[i] = this[i];
+        }
+
         /// <summary>Returns the differences of the values at each position.</summary>
         public static NumericalVariable operator -(NumericalVariable variable1, NumericalVariable variable2)
         {

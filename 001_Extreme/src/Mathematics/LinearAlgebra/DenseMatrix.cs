@@ -20,6 +20,17 @@ namespace Extreme.Mathematics.LinearAlgebra
         internal MatrixElementOrder elementOrder = MatrixElementOrder.ColumnMajor;
 
         /// <summary>
+        /// A new identity matrix of the given dimension.
+        /// </summary>
+        public static DenseMatrix GetIdentity(int dimension)
+        {
+            DenseMatrix result = new DenseMatrix(dimension, dimension);
+            for (int i = 0; i < dimension; i++)
+                result[i, i] = 1.0;
+            return result;
+        }
+
+        /// <summary>
         /// A matrix of zeros.
         /// </summary>
         public DenseMatrix(int rowCount, int columnCount)

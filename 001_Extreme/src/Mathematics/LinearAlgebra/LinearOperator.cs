@@ -56,6 +56,13 @@ namespace Extreme.Mathematics.LinearAlgebra
             return Solve(rightHandSide.ToDenseMatrix(), true);
         }
 
+        public DenseMatrix SolveTranspose(Matrix rightHandSide)
+        {
+            if (ReferenceEquals(rightHandSide, null))
+                throw new ArgumentNullException("rightHandSide");
+            return SolveTranspose(rightHandSide.ToDenseMatrix(), true);
+        }
+
         public abstract double GetDeterminant();
 
         public abstract double EstimateConditionNumber();

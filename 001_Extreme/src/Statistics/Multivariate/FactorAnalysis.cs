@@ -580,7 +580,7 @@ namespace Extreme.Statistics.Multivariate
                 int j = 0;
                 foreach (DenseVector column in data.Columns)
                 {
-                    NumericalVariable variable = DependentVariables[j++];
+                    NumericalVariable variable = (NumericalVariable)DependentVariables[j++];
                     variable.CopyTo(column);
 
                     // Standardize if desired.
