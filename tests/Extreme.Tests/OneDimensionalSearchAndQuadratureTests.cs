@@ -64,3 +64,25 @@ public class AlgorithmToleranceTests
         Assert.False(Extreme.Mathematics.Algorithms.AlgorithmHelper.IsIntervalWithinTolerance(algorithm, 1, 1.5));
     }
 }
+
+public class ConvergenceTestRules
+{
+    [Fact]
+    public void RelativeToleranceScalesWithTheValueAndBadErrorsEndTheRun()
+    {
+        // Relative: an error of 0.5 at a value of 1000 is within 1e-3 * 1000 = 1, not at 100.
+        double value = 1000, error = 0.5;
+        var test = new Extreme.Mathematics.Algorithms.SimpleConvergenceTest();
+        test.ConvergenceCriterion = ConvergenceCriterion.WithinRelativeTolerance;
+        test.RelativeTolerance = 1e-3;
+        test.ErrorEvaluator = () => error;
+        test.ValueEvaluator = () => value;
+        Assert.Equal(AlgorithmStatus.Converged, test.TestConvergence());
+        value = 100;
+        Assert.Equal(AlgorithmStatus.Busy, test.TestConvergence());
+        error = double.NaN;
+        Assert.Equal(AlgorithmStatus.BadFunction, test.TestConvergence());
+        error = double.PositiveInfinity;
+        Assert.Equal(AlgorithmStatus.Divergent, test.TestConvergence());
+    }
+}

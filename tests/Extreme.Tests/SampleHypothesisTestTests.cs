@@ -41,6 +41,8 @@ public class SampleHypothesisTestTests
             actual.Increment(face, counts[face - 1]);
             expected.Increment(face, 10);
         }
+        // A value outside every bin is left out.
+        actual.Increment(7, 1);
         Assert.Equal(60.0, actual.TotalValue);
         Assert.Equal(20.0, actual.Bins[5].Value);
         var test = new ChiSquareGoodnessOfFitTest(actual, expected);
