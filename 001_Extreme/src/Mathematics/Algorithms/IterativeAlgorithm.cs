@@ -6,10 +6,12 @@ namespace Extreme.Mathematics.Algorithms
     /// </summary>
     public abstract class IterativeAlgorithm
     {
+        /// <summary>The default tolerance: 2^-26, about the square root of the machine precision.</summary>
+        protected const double DefaultTolerance = 1.4901161193847656e-08;
+
         private ConvergenceCriterion convergenceCriterion = ConvergenceCriterion.WithinAnyTolerance;
-        // 2^-26, about the square root of the machine precision.
-        private double absoluteTolerance = 1.4901161193847656e-08;
-        private double relativeTolerance = 1.4901161193847656e-08;
+        private double absoluteTolerance = DefaultTolerance;
+        private double relativeTolerance = DefaultTolerance;
 
         /// <summary>Gets or sets the maximum number of iterations.</summary>
         public abstract int MaxIterations { get; set; }
