@@ -7,7 +7,7 @@ namespace Extreme.Statistics
     /// A count of values in adjacent bins; each bin holds the values from its lower bound up to,
     /// but not including, its upper bound.
     /// </summary>
-    public partial class Histogram
+    public class Histogram
     {
         private readonly List<HistogramBin> bins = new List<HistogramBin>();
 
