@@ -46,7 +46,7 @@ Partial Public NotInheritable Class GridForm
 	End Sub
 
 	' The spread of the pane that has the focus.
-	Private Function ActiveSpread() As FarPoint.Win.Spread.FpSpread
+	Friend Function ActiveSpread() As FarPoint.Win.Spread.FpSpread
 		If ActivePane = ImportSettings.EditTarget.Grid Then Return FpSpread1
 		Return FpSpread2
 	End Function

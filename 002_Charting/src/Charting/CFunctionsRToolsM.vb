@@ -437,7 +437,7 @@ Namespace Charting
         End Sub
 
     End Module
-    Friend NotInheritable Class SelectionUndoAction
+    Partial Friend NotInheritable Class SelectionUndoAction
         Inherits FarPoint.Win.Spread.UndoRedo.UndoAction
 
         Friend _lastIndex As Integer
