@@ -50,7 +50,7 @@ Friend NotInheritable Class CellTextUndoAction2
         End If
 
         ' Helper column arguments are one-based, so range.Column 0 becomes column 1.
-        Call ExportHelpers.ApplyColumnFormat(range.Column + 1, ExportHelpers.GetVariableFormat(range.Column + 1))
+        Call ExportHelpers.ApplyColumnCellType(range.Column + 1)
 
         ' Bounds are one-based and inclusive. For example, Row 2 with RowCount 3 checks rows 3 to
         ' 5.
