@@ -108,7 +108,7 @@ Partial Module LabelHelpers
         ExportHelpers.ReadVarInfoField(ImportSettings.VariableField.Row2, VarFactor.Var.VarNo, sRecord)
         ' DoType selects the label source. ValueLabel receives its text: inline pairs for
         ' NamedList, a list name for ListColumn, or a file spec for FileSource.
-        DoType = AppContext.ChartFormFactory.ValueLabels().GetValueLabelByName(sRecord.ValueLabel, ValueLabel)
+        DoType = AppContext.ChartFormFactory.ValueLabels().ParseLabelSpec(sRecord.ValueLabel, ValueLabel)
         Select Case DoType
 
             ' -----------------------------------------------------------------------------------------------------

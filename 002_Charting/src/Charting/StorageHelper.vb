@@ -248,7 +248,7 @@ Partial Module StorageHelper
         'uniqueIndex   Loop index
         uniqueCount = 0
         ' values is passed ByRef and sorted in place, so the caller's array comes back sorted.
-        RankUtilities.SortObjectArray(dataKind, valueCount, values)
+        RankUtilities.SortValues(dataKind, valueCount, values)
 
 
         'Find all different values.
