@@ -153,9 +153,9 @@ Friend NotInheritable Class ReplaceUndoAction
                 If .TransformTable.NumColumns > 0 Then
                     For row = 1 To .TransformTable.NumColumns
                         If .TransformTable.Items(row).Format <> ImportSettings.ValueFormat.Formula Then
-                            For col = 1 To .TransformTable.Columns(row).NumValues
+                            For col = 1 To .TransformTable.Items(row).Width
                                 ' mvarColText must convert with CDbl, or this comparison throws.
-                                If .TransformTable.Columns(row).Values(col) = CDbl(mvarColText) Then
+                                If .TransformTable.Items(row).WidthList(col) = CDbl(mvarColText) Then
                                     ' The header text in sheet row 7 of the transformation column
                                     ' is rewritten with the new name and stored through
                                     ' ApplyCellChange.
@@ -173,7 +173,7 @@ Friend NotInheritable Class ReplaceUndoAction
                             ' the table is marked for refresh.
                             .TransformTable.Modified = True
                             AppContext.ChartFormFactory.ActiveForm().TransformTable.NeedsRefresh = True
-                            .TransformTable.Columns(row).Invalid = True
+                            .TransformTable.Items(row).Format = ImportSettings.ValueFormat.Invalid
                         End If
                     Next
                 End If
