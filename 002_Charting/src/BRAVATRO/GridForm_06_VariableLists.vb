@@ -137,7 +137,7 @@ Partial Public NotInheritable Class GridForm
                 CheckTempName(TempName)
             End If
 
-            ExportHelpers.SaveVariableInfo(I, True, False, TempName, False)
+            ExportHelpers.SetVariableName(I, True, False, TempName, False)
             ExportHelpers.ApplyCellChange("", ImportSettings.VariableField.ColumnSpan, I)
         Next I
 

@@ -460,7 +460,7 @@ Partial Module ExportHelpers
                 Case ImportSettings.VariableField.Column2 ' Calculation Configuration
                     ' Variable Configuration Grid
                     If Not ReportSettings.IsOpening And Not AppContext.ChartFormFactory.ActiveForm.IsLoadingFile Then
-                        UpdateCalculationConfig( _
+                        SetVariableName( _
                             column, _
                             True, _
                             False, _

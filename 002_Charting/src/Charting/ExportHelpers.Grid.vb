@@ -20,3 +20,18 @@ Partial Module ExportHelpers
 
 End Module
 End Namespace
+Namespace Charting
+Partial Module ExportHelpers
+
+    ''' <summary>
+    ''' Names variable column. With checkName the name is first made legal and, unless
+    ''' skipDuplicateCheck, different from the other variables' names (MakeUniqueName, which with
+    ''' updateGrid also shows an altered name); then it is written into the variable's name field.
+    ''' </summary>
+    Public Sub SetVariableName(ByVal column As Integer, ByVal checkName As Boolean, ByVal skipDuplicateCheck As Boolean, ByVal name As String, ByVal updateGrid As Boolean)
+        If checkName Then MakeUniqueName(name, column, skipDuplicateCheck, ReportSettings.SortColumnIndex, Tolerances.UpperColumnLabels, updateGrid)
+        SetCellValueSafe(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, ImportSettings.VariableField.Column2 + 1, column, name)
+    End Sub
+
+End Module
+End Namespace
