@@ -269,7 +269,7 @@ Partial Module ConditionChecker
 						' M keeps the row count from before the filter, so rows that drop out can
 						' be reset below.
 						M = .Context.EvalContexts(0).rowNoMax
-						.Context.EvalContexts(0).varNoMax = ExportHelpers.CountActiveRows()
+						.Context.EvalContexts(0).varNoMax = ExportHelpers.GetLastDataRow()
 						.Context.EvalContexts(0).rowNoMax = .Context.EvalContexts(0).varNoMax
 						If ClearOnly Then
 							FirstRow = 1

@@ -234,7 +234,7 @@ Namespace Charting
                 SortedOffsets(1) = sourceColumn
                 Exit Sub
             End If
-            WeightIndex = ExportHelpers.GetRowLimit()
+            WeightIndex = ExportHelpers.GetLastDataRow()
             lastRow = ExportHelpers.FindLastFilledRow(sourceColumn, WeightIndex)
             If lastRow <= 0 Then
                 Exit Sub
@@ -243,7 +243,7 @@ Namespace Charting
             ' FillLevel must be at least the number of non-missing values up to lastRow, or
             ' values(count) goes out of range.
             ReDim values(FillLevel)
-            kind = ExportHelpers.GetDataKind(sourceColumn)
+            kind = ExportHelpers.GetVarType(sourceColumn)
             info.VarNo = sourceColumn
             Select Case kind
                 Case ValueModule.DataKind.Ascending2
@@ -254,7 +254,8 @@ Namespace Charting
                     info.InternalType = BRAVATRO.Enums._InternalType.[Date]
             End Select
             For i = 1 To lastRow
-                cellValue = ExportHelpers.GetRowValue(i, info)
+                info.Row = i
+                cellValue = ExportHelpers.GetRowValue(info)
                 ' Rows flagged as missing are skipped, so count can be smaller than lastRow.
                 If Not info.IsMissing Then
                     count += 1
