@@ -21,3 +21,24 @@ Partial Module ExportHelpers
 
 End Module
 End Namespace
+Namespace Charting
+Partial Module ExportHelpers
+
+    ''' <summary>
+    ''' Writes row (1-based) of the variables values(1 To count) from rowData, indexed by variable
+    ''' number, into the data sheet; the missing-value marker -1.7E+308 leaves the cell empty. The
+    ''' reverse of ApplyRowValues.
+    ''' </summary>
+    Public Sub WriteRowValues(ByVal row As Integer, ByVal count As Integer, ByRef values() As ValueModule.ValueType, ByRef rowData() As Object)
+        For index As Integer = 1 To count
+            Dim varNo As Integer = values(index).VarNo
+            If varNo > 0 Then
+                Dim value As Object = rowData(varNo)
+                If IsNumeric(value) AndAlso Not TypeOf value Is String AndAlso CDbl(value) = -1.7E+308 Then value = Nothing
+                SetCellValue(value, row, varNo)
+            End If
+        Next index
+    End Sub
+
+End Module
+End Namespace

@@ -315,7 +315,7 @@ Namespace Charting
 							AlignmentPadding = AlignmentPadding + 1
 						Loop
 						' The row is stored only after every target has been computed.
-						ExportHelpers.StoreRow((TableIndex), AlignmentBytes, SecondaryValues, TaggedObjects)
+						ExportHelpers.WriteRowValues((TableIndex), AlignmentBytes, SecondaryValues, TaggedObjects)
 						' Progress is reported every 1000 rows.
 						If TableIndex Mod 1000 = 0 Then
 							ExportHelpers.ShowStatus(StringTable2.GetText(521988) & SecondaryValues(1).VarNo & StringTable2.GetText(280973) & TableIndex, False, True)

@@ -50,14 +50,14 @@ Partial Friend NotInheritable Class ExpressionParser
 
                 'Row by row !
                 If ItemCount = ChunkSize Then
-                    ExportHelpers.RowRead(TableIndex, 1, SecondaryValues, TaggedObjects)
+                    ExportHelpers.WriteRowValues(TableIndex, 1, SecondaryValues, TaggedObjects)
                 End If
 
             Next ItemCount
 
             ' Progress is reported every 1000 rows to keep the interface responsive.
             If TableIndex Mod 1000 = 0 Then
-                ExportHelpers.UpdateProgress("Reading data " & SecondaryValues(1).VarNo & " row " & TableIndex, False, True)
+                ExportHelpers.ShowStatus("Reading data " & SecondaryValues(1).VarNo & " row " & TableIndex, False, True)
             End If
 
         Next TableIndex
@@ -127,7 +127,7 @@ Partial Friend NotInheritable Class ExpressionParser
                 ReDim DeferredList(FillLevel)
                 ReDim TaskQueue(FillLevel)
 
-                ExportHelpers.W_InitVariable(ExtraValues(1))
+                ExportHelpers.FillValueInfo(ExtraValues(1))
                 For TableIndex = 1 To FillLevel
                     ExportHelpers.ApplyRowValues(TableIndex, 1, ExtraValues, TaggedObjects, TableCount)
                     TaskQueue(TableIndex) = TaggedObjects(ExtraValues(1).VarNo)
@@ -152,7 +152,7 @@ Partial Friend NotInheritable Class ExpressionParser
 
                 ExtraValues(1).VarNo = AlignmentPadding
 
-                ExportHelpers.W_InitVariable(ExtraValues(1))
+                ExportHelpers.FillValueInfo(ExtraValues(1))
 
                 For TableIndex = 1 To FillLevel
                     'Write back file content 
@@ -161,10 +161,10 @@ Partial Friend NotInheritable Class ExpressionParser
                     Else
                         TaggedObjects(AlignmentPadding) = -1.7E+308
                     End If
-                    ExportHelpers.RowRead(TableIndex, 1, ExtraValues, TaggedObjects)
+                    ExportHelpers.WriteRowValues(TableIndex, 1, ExtraValues, TaggedObjects)
 
                     If TableIndex Mod 1000 = 0 Then
-                        ExportHelpers.UpdateProgress("Reading data " & ExtraValues(1).VarNo & " row " & TableIndex, False, True)
+                        ExportHelpers.ShowStatus("Reading data " & ExtraValues(1).VarNo & " row " & TableIndex, False, True)
                     End If
 
                 Next TableIndex

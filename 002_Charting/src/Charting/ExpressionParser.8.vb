@@ -264,7 +264,7 @@ Namespace Charting
                         ' The result goes into the target column, which is the first entry of
                         ' SecondaryValues.
                         TaggedObjects(PageHeight) = ActiveContext
-                        Call ExportHelpers.TransData(TableIndex, 1, SecondaryValues, TaggedObjects)
+                        Call ExportHelpers.WriteRowValues(TableIndex, 1, SecondaryValues, TaggedObjects)
                         ' Progress is reported every 1000 rows so that updates do not slow the
                         ' loop.
                         If TableIndex Mod 1000 = 0 Then
