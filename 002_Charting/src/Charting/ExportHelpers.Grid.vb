@@ -35,3 +35,30 @@ Partial Module ExportHelpers
 
 End Module
 End Namespace
+Namespace Charting
+Partial Module ExportHelpers
+
+    ''' <summary>
+    ''' Reads the variables' names (and with includeLabels their labels) back from the variable
+    ''' sheet into the name lists the filter, formula and procedure code look names up in, after
+    ''' variables were added, removed or renamed. Lists are 1-based.
+    ''' </summary>
+    Public Sub SaveVariableInfo(ByVal includeLabels As Boolean)
+        Dim count As Integer = ReportSettings.SortColumnIndex
+        ReDim ReportSettings.VarNames(count)
+        ReDim ReportSettings.UpperVarNames(count)
+        ReDim ReportSettings.ColumnNames(count)
+        ReDim Tolerances.UpperColumnLabels(count)
+        If includeLabels Then ReDim ReportSettings.VariableLabels(count)
+        For col As Integer = 1 To count
+            Dim name As String = CStr(GetFieldValue(ImportSettings.VariableField.Column2, col))
+            ReportSettings.VarNames(col) = name
+            ReportSettings.ColumnNames(col) = name
+            ReportSettings.UpperVarNames(col) = UCase(name)
+            Tolerances.UpperColumnLabels(col) = UCase(name)
+            If includeLabels Then ReportSettings.VariableLabels(col) = GetVariableLabel(col)
+        Next col
+    End Sub
+
+End Module
+End Namespace
