@@ -62,3 +62,20 @@ Partial Module ExportHelpers
 
 End Module
 End Namespace
+Namespace Charting
+Partial Module ExportHelpers
+
+    ''' <summary>File > Print Setup: the page setup dialog; its orientation is kept for printing the data sheet.</summary>
+    Public Sub DoPrintSetupStuff()
+        Dim form As BRAVATRO.GridForm = AppContext.ChartFormFactory.ActiveForm()
+        Using dialog As New PageSetupDialog()
+            dialog.PageSettings = New System.Drawing.Printing.PageSettings()
+            dialog.PageSettings.Landscape = (form._printInfo.Orientation = FarPoint.Win.Spread.PrintOrientation.Landscape)
+            If dialog.ShowDialog(form) = DialogResult.OK Then
+                form._printInfo.Orientation = If(dialog.PageSettings.Landscape, FarPoint.Win.Spread.PrintOrientation.Landscape, FarPoint.Win.Spread.PrintOrientation.Portrait)
+            End If
+        End Using
+    End Sub
+
+End Module
+End Namespace
