@@ -37,6 +37,14 @@ Friend NotInheritable Class PasteUndoAction : Inherits UndoAction
     ''' <summary>A paste; transposed for the special paste.</summary>
     Friend Sub New(ByVal transposed As Boolean)
         pastetransposed = transposed
+        ' The paste goes to the sheet of the data window's active pane, over its selection.
+        sel_SheetView = AppContext.ChartFormFactory.ActiveForm().ActiveSpread().ActiveSheet
+        Get_Paste_Ranges(SuspendSetActiveCell)
+    End Sub
+
+    ''' <summary>Writes the clipboard cells over the paste range worked out by Get_Paste_Ranges.</summary>
+    Public Overrides Sub PerformAction(ByVal sender As Object)
+        If Not SuspendSetActiveCell Then Get_ClipRefData(True)
     End Sub
     ''' <summary>
     ''' Captures the cells that the paste will overwrite as CSV before the paste happens. The return
@@ -125,7 +133,7 @@ Friend NotInheritable Class PasteUndoAction : Inherits UndoAction
         Dim ro As Integer
 
         Try
-            If Not ClipRows Then
+            If Not pastetransposed Then
                 ' Non-transposed branch: LineOffset keeps counting across repeated blocks, so each
                 ' copy lands below the previous one.
                 For ro = 1 To TotalRows
@@ -238,7 +246,7 @@ Friend NotInheritable Class PasteUndoAction : Inherits UndoAction
             TotalClipColumns = LineParser.GetColumnCount(clipLine(1), StringTable2.GetText(171779), clipCell)
 
             ' For a transposed paste, the row and column counts swap.
-            If Not ClipRows Then
+            If Not pastetransposed Then
                 ClipRowCount = TotalClipRows
                 ClipColumnCount = TotalClipColumns
             Else
