@@ -5,7 +5,7 @@ Namespace Charting
 ''' Undo action that saves a cell block, with its row and column clip info, and pastes it back on
 ''' undo.
 ''' </summary>
-Friend NotInheritable Class ClipboardUndoAction
+Partial Friend NotInheritable Class ClipboardUndoAction
     Inherits UndoAction
 
     Dim mvarSheetView As FarPoint.Win.Spread.SheetView
