@@ -8,7 +8,7 @@ Module FormManager
     ''' settings and lets the close through), closes every other open window, then the main window.
     ''' </summary>
     Public Sub ExitFrms()
-        ReportSettings.ShutDownFlag = 1
+        ReportSettings.ShutDownFlag = CInt(True)
         Dim main As Form = Nothing
         Dim open As New List(Of Form)
         For Each f As Form In Application.OpenForms
