@@ -79,3 +79,32 @@ Partial Module ExportHelpers
 
 End Module
 End Namespace
+Namespace Charting
+Partial Module ExportHelpers
+
+    ''' <summary>
+    ''' Readies the lists a text's variable names are replaced from: the names (SaveVariableInfo),
+    ''' each variable's label (its name when it has none) in ColumnLabels, and in ColumnOrder the
+    ''' variables longest name first, so a name is never replaced inside a longer one.
+    ''' </summary>
+    Public Sub FSR_SaveVariables()
+        SaveVariableInfo(True)
+        Dim count As Integer = ReportSettings.SortColumnIndex
+        ReDim ReportSettings.ColumnLabels(count)
+        Dim order As New List(Of Integer)
+        For col As Integer = 1 To count
+            ReportSettings.ColumnLabels(col) = If(ReportSettings.VariableLabels(col) <> "", ReportSettings.VariableLabels(col), ReportSettings.ColumnNames(col))
+            order.Add(col)
+        Next col
+        order.Sort(Function(a As Integer, b As Integer)
+                       Dim byLength As Integer = Len(ReportSettings.ColumnNames(b)).CompareTo(Len(ReportSettings.ColumnNames(a)))
+                       Return If(byLength <> 0, byLength, a.CompareTo(b))
+                   End Function)
+        ReDim ReportSettings.ColumnOrder(count)
+        For i As Integer = 1 To count
+            ReportSettings.ColumnOrder(i) = order(i - 1)
+        Next i
+    End Sub
+
+End Module
+End Namespace

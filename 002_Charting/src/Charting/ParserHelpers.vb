@@ -338,7 +338,7 @@ Module ParserHelpers
                                     lowerValue = MathHelper.ParseIntegerPart(bounds(1))
                                 Else
                                     lowerValue = maxIndex
-                                    firstName = ModelStringOps.FU_CleanName(bounds(1))
+                                    firstName = FormatHelpers.CleanName(bounds(1), False)
                                     ' A negative result means the name was not found. In silent
                                     ' mode the sub returns with message set and indices only
                                     ' partly filled; otherwise error 33000 is raised carrying
@@ -357,7 +357,7 @@ Module ParserHelpers
                                     lowerValue = MathHelper.ParseIntegerPart(bounds(1))
                                 Else
                                     lowerValue = maxIndex
-                                    secondName = ModelStringOps.FU_CleanName(bounds(1))
+                                    secondName = FormatHelpers.CleanName(bounds(1), False)
                                     Call LineParser.LookupName(ReportSettings.ColumnNames, lowerValue, UCase(secondName))
                                     If (lowerValue < 0) Then
                                         message = FormatHelpers.FU_QuoteText(secondName, False) & StringTable2.GetText(1062935)
@@ -370,7 +370,7 @@ Module ParserHelpers
                                     upperValue = MathHelper.ParseIntegerPart(bounds(2))
                                 Else
                                     upperValue = maxIndex
-                                    lastName = ModelStringOps.FU_CleanName(bounds(2))
+                                    lastName = FormatHelpers.CleanName(bounds(2), False)
                                     Call LineParser.LookupName(ReportSettings.ColumnNames, upperValue, UCase(lastName))
                                     If (upperValue < 0) Then
                                         message = FormatHelpers.FU_QuoteText(lastName, False) & StringTable2.GetText(1062935)
