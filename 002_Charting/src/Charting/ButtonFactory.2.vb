@@ -89,13 +89,13 @@ Partial Module ButtonFactory
                 DialogLayoutModule.BuildDialogControls(iType, sCommand, N, sRecords, State)
 
             Case 160
-                DemandRecordParser.BuildLayout(iType, sCommand, N, sRecords, State)
+                DialogLayouts2.BuildDialogLayout(iType, sCommand, N, sRecords, State)
 
             Case 161
-                PatternRecordParser.BuildLayout(iType, sCommand, N, sRecords, State)
+                ScreenBuilder.BuildScreen(iType, sCommand, N, sRecords, State)
 
             Case 162
-                CurveRecordParser.BuildLayout(iType, sCommand, N, sRecords, State)
+                ScreenBuilder.BuildScreen(iType, sCommand, N, sRecords, State)
 
             Case 164 To 166
                 ScreenBuilder.BuildScreen(iType, sCommand, N, sRecords, State)
