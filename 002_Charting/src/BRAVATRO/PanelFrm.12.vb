@@ -343,7 +343,7 @@ Partial Public NotInheritable Class PanelFrm
                 ' e.g. combo 8 drives text box 7.
                 For i = 4 To 344 Step 4
                     If Index = i Then
-                        ButtonFactory.ComboColSel(Textbox1(Index - 1), Index - 1, Records, ProcIdNum, True, "")
+                        ButtonFactory.SetTextBoxValue(Textbox1(Index - 1), Index - 1, Records, ProcIdNum, True, "")
                         Exit For
                     End If
                 Next

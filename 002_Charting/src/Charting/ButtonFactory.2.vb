@@ -650,7 +650,7 @@ Partial Module ButtonFactory
                             .Fmt = CInt(bWords(1))
                             .Val(0) = ChangeListofRowsD(bWords(9))
                             ' Val(1) stores the converted colour of field 11 as a string.
-                            .Val(1) = CStr(ColorConversion.ToColorValue(bWords(11)))
+                            .Val(1) = CStr(ColorConversion.ToDouble2(bWords(11)))
                             .Val(2) = bWords(12)
                             .Val(3) = bWords(13)
 
@@ -680,7 +680,7 @@ Partial Module ButtonFactory
                             ' Val(1) to Val(5) come from fields 11 to 15, with field 12 stored as
                             ' a converted colour. The optional entries field follows at 16.
                             .Val(1) = bWords(11)
-                            .Val(2) = CStr(ColorConversion.ToColorValue(bWords(12)))
+                            .Val(2) = CStr(ColorConversion.ToDouble2(bWords(12)))
                             .Val(3) = bWords(13)
                             .Val(4) = bWords(14)
                             .Val(5) = bWords(15)
@@ -729,9 +729,9 @@ Partial Module ButtonFactory
                             .Qtls = bWords(8)
                             .Fmt = CInt(MathHelper.ParseIntegerPart(bWords(1)))
                             .Val(0) = ChangeListofRowsD(bWords(9))
-                            .Val(1) = CStr(ColorConversion.ToColorValue(bWords(11)))
+                            .Val(1) = CStr(ColorConversion.ToDouble2(bWords(11)))
                             .Val(2) = bWords(12)
-                            .Val(3) = CStr(ColorConversion.ToColorValue(bWords(13)))
+                            .Val(3) = CStr(ColorConversion.ToDouble2(bWords(13)))
                             .Val(4) = bWords(14)
                             .Val(5) = bWords(15)
 
@@ -761,7 +761,7 @@ Partial Module ButtonFactory
 
                             .sVar_Flag = VB.Trim(bWords(10))
                             .Val(1) = bWords(11)
-                            .Val(2) = CStr(ColorConversion.ToColorValue(bWords(12)))
+                            .Val(2) = CStr(ColorConversion.ToDouble2(bWords(12)))
                             .Val(3) = bWords(13)
                             .Val(4) = bWords(14)
                             .Val(5) = bWords(15)
@@ -789,7 +789,7 @@ Partial Module ButtonFactory
                             .Qtls = bWords(8)
                             .Fmt = CInt(bWords(1))
                             ' Field 9 is stored as a colour here, not as a row list.
-                            .Val(0) = CStr(ColorConversion.ToColorValue(bWords(9)))
+                            .Val(0) = CStr(ColorConversion.ToDouble2(bWords(9)))
                             .Val(1) = bWords(11)
                             .Val(2) = bWords(12)
 
@@ -814,7 +814,7 @@ Partial Module ButtonFactory
                             .sVar_Flag = bWords(10)
                             .Qtls = bWords(8)
                             .Fmt = CInt(bWords(1))
-                            .Val(0) = CStr(ColorConversion.ToColorValue(bWords(9)))
+                            .Val(0) = CStr(ColorConversion.ToDouble2(bWords(9)))
                             .Val(1) = bWords(11)
                             .Val(2) = bWords(12)
                             .Val(3) = bWords(13)
@@ -847,7 +847,7 @@ Partial Module ButtonFactory
                             .sVar_Flag = bWords(10)
                             .Qtls = bWords(8)
                             .Fmt = CInt(bWords(1))
-                            .Val(0) = CStr(ColorConversion.ToColorValue(bWords(9)))
+                            .Val(0) = CStr(ColorConversion.ToDouble2(bWords(9)))
 
                             y = y + 1
                             If x > 10 Then
@@ -963,7 +963,7 @@ Partial Module ButtonFactory
                             .Qtls = bWords(8)
                             .Fmt = CInt(bWords(1))
                             .Val(0) = bWords(9)
-                            .Val(1) = CStr(ColorConversion.ToColorValue(bWords(11)))
+                            .Val(1) = CStr(ColorConversion.ToDouble2(bWords(11)))
 
                             If x > 11 Then
                                 Call FrameNavigator.LoadEntries(bWords(12), k, Words)
@@ -1134,40 +1134,40 @@ Partial Module ButtonFactory
                             Select Case .CommandStock
                                 Case 46, 50, 52, 54, 58, 59
                                     If x >= 11 Then
-                                        .ci1LenN = CodeParser.ParseCode(bWords(11))
+                                        .ci1LenN = MathHelper.ParseIntegerPart(bWords(11))
                                     Else
                                         .ci1LenN = 0
                                     End If
                                     If x >= 12 Then
-                                        .ci1LenP = CodeParser.ParseCode(bWords(12))
+                                        .ci1LenP = MathHelper.ParseIntegerPart(bWords(12))
                                     Else
                                         .ci1LenP = 0
                                     End If
                                     If x >= 13 Then
-                                        .ci2LenN = CodeParser.ParseCode(bWords(13))
+                                        .ci2LenN = MathHelper.ParseIntegerPart(bWords(13))
                                     Else
                                         .ci2LenN = 0
                                     End If
                                     If x >= 14 Then
-                                        .ci2LenP = CodeParser.ParseCode(bWords(14))
+                                        .ci2LenP = MathHelper.ParseIntegerPart(bWords(14))
                                     Else
                                         .ci2LenP = 0
                                     End If
                                 Case 47, 53, 56, 57, 71, 72, 79, 80, 84, 85, 86
                                     If x >= 11 Then
-                                        .ci1LenN = CodeParser.ParseCode(bWords(11))
+                                        .ci1LenN = MathHelper.ParseIntegerPart(bWords(11))
                                     Else
                                         .ci1LenN = 0
                                     End If
 
                                 Case 60, 94
                                     If x >= 11 Then
-                                        .ci1LenN = CodeParser.ParseCode(bWords(11))
+                                        .ci1LenN = MathHelper.ParseIntegerPart(bWords(11))
                                     Else
                                         .ci1LenN = 0
                                     End If
                                     If x >= 12 Then
-                                        .ci1LenP = CodeParser.ParseCode(bWords(12))
+                                        .ci1LenP = MathHelper.ParseIntegerPart(bWords(12))
                                     Else
                                         .ci1LenP = 0
                                     End If
@@ -1192,7 +1192,7 @@ Partial Module ButtonFactory
                                     ' For code 78, a missing field 12 leaves ci1LenN unchanged
                                     ' rather than setting it to 0.
                                     If x >= 12 Then
-                                        .ci1LenN = CodeParser.ParseCode(bWords(12))
+                                        .ci1LenN = MathHelper.ParseIntegerPart(bWords(12))
                                     End If
                             End Select
 

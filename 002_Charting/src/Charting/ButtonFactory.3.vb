@@ -383,7 +383,7 @@ Partial Module ButtonFactory
                     For i = 1 To .NumFields
                         Select Case .Records(i).VariableID
                             Case 5, 13, 31, 49, 0, 30, 99
-                                InitFieldTextBox(.Textbox1(i), i, .Records, .ProcIdNum, True, "")
+                                SetTextBoxValue(.Textbox1(i), i, .Records, .ProcIdNum, True, "")
                         End Select
                     Next i
             End Select
@@ -421,6 +421,27 @@ Partial Module ButtonFactory
         End With
 
     End Sub
+
+    ''' <summary>
+    ''' Joins a panel text box and its record: with fromBox the box's trimmed text goes into the
+    ''' record, otherwise the box shows the record's value. Non-blank text is coloured as in
+    ''' ValidateTextBoxColor: red when it does not parse for the procedure (TryFormatValue).
+    ''' </summary>
+    Public Sub SetTextBoxValue(ByVal tb As TextBox, ByVal index As Integer, ByRef records() As PlotData.VariableInfo, ByVal procId As Integer, ByVal fromBox As Boolean, ByVal errorText As String)
+        If fromBox Then
+            records(index).Values(0) = VB.Trim(tb.Text)
+        Else
+            tb.Text = CStr(records(index).Values(0))
+        End If
+        If VB.Trim(tb.Text) <> "" Then
+            tb.ForeColor = If(TryFormatValue(tb.Text, records, index, errorText, procId), SystemColors.ControlText, Color.Red)
+        End If
+    End Sub
+
+    ''' <summary>The text of a segment that is not bracketed, with any stray brackets taken out.</summary>
+    Function PicketSegmentNoParen(ByVal sfrac As String) As String
+        Return VB.Replace(VB.Replace(sfrac, StringTable2.GetText(268981), ""), StringTable2.GetText(177008), "")
+    End Function
 
 End Module
 End Namespace
