@@ -12,7 +12,7 @@ Partial Public NotInheritable Class PanelFrm
 			Dim NewText As String = ""
 			Dim BoxIdx As Integer = 30
 			Try
-				ModelBuilder.GetParmField(Records, 204, 205, 247, 243, BoxIdx, 244, NewText)  'model statement
+				ModelBuilder.BuildModel(Records, 204, 205, 247, 243, BoxIdx, 244, NewText)  'model statement
 				NewText = ParserHelpers.SubstituteLabels(NewText)
 				Records(BoxIdx).Text(0) = NewText
 				Textbox1(BoxIdx).Text = NewText
@@ -26,7 +26,7 @@ Partial Public NotInheritable Class PanelFrm
 			Dim NewText As String = ""
 			Dim BoxIdx As Integer = 67
 			Try
-				ModelBuilder.GetParmField(Records, 1, 3, 98, 110, BoxIdx, 128, NewText)  'model statement
+				ModelBuilder.BuildModel(Records, 1, 3, 98, 110, BoxIdx, 128, NewText)  'model statement
 				NewText = ParserHelpers.SubstituteLabels(NewText)
 				Records(BoxIdx).Text(0) = NewText
 				Textbox1(BoxIdx).Text = NewText
@@ -38,7 +38,7 @@ Partial Public NotInheritable Class PanelFrm
 			Dim NewText As String = ""
 			Dim BoxIdx As Integer = 67
 			Try
-				ModelBuilder.GetParmField(Records, 1, 3, 98, 110, BoxIdx, 128, NewText)  'model statement
+				ModelBuilder.BuildModel(Records, 1, 3, 98, 110, BoxIdx, 128, NewText)  'model statement
 				NewText = ParserHelpers.SubstituteLabels(NewText)
 				Records(BoxIdx).Text(0) = NewText
 				Textbox1(BoxIdx).Text = NewText
@@ -50,7 +50,7 @@ Partial Public NotInheritable Class PanelFrm
 			Dim NewText As String = ""
 			Dim BoxIdx As Integer = 67
 			Try
-				ModelBuilder.GetParmField(Records, 1, 3, 21, 22, BoxIdx, 24, NewText)  'model statement
+				ModelBuilder.BuildModel(Records, 1, 3, 21, 22, BoxIdx, 24, NewText)  'model statement
 				NewText = ParserHelpers.SubstituteLabels(NewText)
 				Records(BoxIdx).Text(0) = NewText
 				Textbox1(BoxIdx).Text = NewText
@@ -62,7 +62,7 @@ Partial Public NotInheritable Class PanelFrm
 			Dim NewText As String = ""
 			Dim BoxIdx As Integer = 67
 			Try
-				ModelBuilder.GetParmField(Records, 1, 9, 10, 110, BoxIdx, 128, NewText)  'model statement
+				ModelBuilder.BuildModel(Records, 1, 9, 10, 110, BoxIdx, 128, NewText)  'model statement
 				NewText = ParserHelpers.SubstituteLabels(NewText)
 				Records(BoxIdx).Text(0) = NewText
 				Textbox1(BoxIdx).Text = NewText
@@ -74,7 +74,7 @@ Partial Public NotInheritable Class PanelFrm
 			Dim NewText As String = ""
 			Dim BoxIdx As Integer = 67
 			Try
-				ModelBuilder.GetParmField(Records, 4, 9, 10, 110, BoxIdx, 128, NewText)  'model statement
+				ModelBuilder.BuildModel(Records, 4, 9, 10, 110, BoxIdx, 128, NewText)  'model statement
 				NewText = ParserHelpers.SubstituteLabels(NewText)
 				Records(BoxIdx).Text(0) = NewText
 				Textbox1(BoxIdx).Text = NewText
@@ -92,7 +92,7 @@ Partial Public NotInheritable Class PanelFrm
 				Dim FirstSet() As Integer = {27, 130, 60, 149, 150, 151, 152}
 				Dim SecondSet() As Integer = {28, 148, 203, 205, 211, 216, 220}
 				Try
-					ModelBuilder.GetParmField(Records, 0, 1, FirstSet, SecondSet, 167, BoxIdx, 169, 100, NewText, FoundCount)
+					ModelBuilder.BuildModelFromLists(Records, 0, 1, FirstSet, SecondSet, 167, BoxIdx, 169, 100, NewText, FoundCount)
 					NewText = ParserHelpers.SubstituteLabels(NewText)
 					Records(BoxIdx).Text(0) = NewText
 					Textbox1(BoxIdx).Text = NewText
@@ -111,7 +111,7 @@ Partial Public NotInheritable Class PanelFrm
 				' SecondSet.
 				Dim SecondSet() As Integer = {-28, 148, 203, 205, 211, 216, 220}
 				Try
-					ModelBuilder.GetParmField(Records, 0, 1, FirstSet, SecondSet, 167, BoxIdx, 169, 100, NewText, FoundCount)
+					ModelBuilder.BuildModelFromLists(Records, 0, 1, FirstSet, SecondSet, 167, BoxIdx, 169, 100, NewText, FoundCount)
 					NewText = ParserHelpers.SubstituteLabels(NewText)
 					Records(BoxIdx).Text(0) = NewText
 					Textbox1(BoxIdx).Text = NewText
@@ -130,7 +130,7 @@ Partial Public NotInheritable Class PanelFrm
 			Dim NewText As String = ""
 			Dim BoxIdx As Integer = 165
 			Try
-				ModelBuilder.GetParmField(Records, 1, 70, 71, 161, BoxIdx, 162, NewText)
+				ModelBuilder.BuildModel(Records, 1, 70, 71, 161, BoxIdx, 162, NewText)
 				NewText = ParserHelpers.SubstituteLabels(NewText)
 				Records(BoxIdx).Text(0) = NewText
 				Textbox1(BoxIdx).Text = NewText
@@ -229,7 +229,7 @@ Partial Public NotInheritable Class PanelFrm
 		  Case 332, 335, 336, 337, 338
 				RefreshResults()
 			Case 339, 351, 349, 350
-				RefreshTTestResults()
+				Set_Labels()
         Case 164
             If Not LayoutInProgress Then
                 Index = System.Array.IndexOf(ComboBox1, eventSender)
@@ -279,7 +279,7 @@ Partial Public NotInheritable Class PanelFrm
 			Case 339, 351, 349, 350
                 Select Case Index
                     Case 108
-                        RefreshTTestResults()
+                        Set_Labels()
                 End Select
 			Case 332, 335, 336, 337, 338
 				Select Case Index

@@ -202,7 +202,7 @@ Module PlotButtonLayouts
         strScript(10) = VB6PRJ.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574732)), (StringTable2.GetText(539869)), 139, 0, 0, 0, "", 0, 0, 0)
         strScript(11) = VB6PRJ.BuildSingleVarBox(Enums._ButtonType.TextBoxSingleVar_5, (StringTable2.GetText(574767)), (StringTable2.GetText(539869)), 139, 0, 0, 0, "", 0, 0, 0)
         strScript(32) = VB6PRJ.BuildHeading((StringTable2.GetText(545639)), 0, 0, 0)
-        Call VB6PRJ.SubScript_42(110, 110)
+        Call VB6PRJ.SetIndent(110, 110)
         strScript(15) = VB6PRJ.BuildList(Enums._ButtonType.List_1, (StringTable2.GetText(544291)), 0, 5, 278, 0, 0, 0, "", 0, 0, 0)
         strScript(16) = VB6PRJ.BuildList(Enums._ButtonType.List_1, (StringTable2.GetText(541443)), 0, 4, 285, 0, 0, 0, "", 0, 0, 0)
         ' The heading joins the plot's help text with a shared suffix, so the help shown follows
