@@ -861,6 +861,36 @@ LZ:
 
    End Sub
 
+   ''' <summary>
+   ''' Shows the rows that the entry's current item lists (State picks the item, see LoadEntries):
+   ''' a row whose number the item holds is shown, greyed out when the number is negated, and a
+   ''' row the item does not hold is hidden and left out of the tab layout (fieldRow -1).
+   ''' </summary>
+   Private Sub RefreshEntryPanel(ByRef Index As Short, ByRef VarList() As PlotData.VariableInfo, ByRef Panel As PanelFrm)
+      Dim J As Integer
+      Dim Row As Integer
+      If VarList(Index).State < 1 Or VarList(Index).State > VarList(Index).ItemCount Then Exit Sub
+      With VarList(Index).Columns(VarList(Index).State)
+         For J = 1 To .CellCount
+            Row = .Cells(J).Index
+            VarList(Row).fieldRow = If(.Cells(J).Flag = 1, -1, 0)
+            For Each Ctrl As Control In RowControls(Row, Panel)
+               Ctrl.Visible = .Cells(J).Flag <> 1
+               Ctrl.Enabled = .Cells(J).Flag = 0
+            Next
+         Next J
+      End With
+   End Sub
+
+   ''' <summary>The controls the panel made for one row (those of its control arrays that hold one).</summary>
+   Private Function RowControls(ByVal Row As Integer, ByVal Panel As PanelFrm) As List(Of Control)
+      Dim Found As New List(Of Control)
+      For Each Arr As Array In New Array() {Panel.Textbox1, Panel.Combobox1, Panel.Checkbox1, Panel.RadioButton1, Panel.Label1, Panel.Listbox1, Panel.CheckedListbox1, Panel.Picturebox1, Panel.SpreadsheetPanel, Panel.DateTime1, Panel.Button1, Panel.Button2, Panel.Button3, Panel.Button4}
+         If Arr IsNot Nothing AndAlso Row <= Arr.GetUpperBound(0) AndAlso Arr.GetValue(Row) IsNot Nothing Then Found.Add(CType(Arr.GetValue(Row), Control))
+      Next
+      Return Found
+   End Function
+
    ''' <summary>Shows the wait cursor while a procedure window is made.</summary>
    Private Sub HourglassOn()
       Cursor.Current = Cursors.WaitCursor

@@ -286,6 +286,14 @@ Partial Module PlotData
                 PlotSubType = value
             End Set
         End Property
+        Public Property Answers As Object()
+            Get
+                Return Values
+            End Get
+            Set(value As Object())
+                Values = value
+            End Set
+        End Property
         Public Property asnVar As Object()
             Get
                 Return Values

@@ -427,7 +427,7 @@ Partial Module RuleRunner
             Select Case acp.Entries(acp.QuesCounter).ItemType
                 Case 1
                     If Crdat(acp.Entries(acp.QuesCounter).VarNumber).IsAsked = 1 Then
-                        Call DoVarDisp(acp.Entries(acp.LastIndex).VarNumber, acp.NormalColor, cts_color, acp.TextColor, cts_color, Crdat, prcn)
+                        Call ColorSelected(acp.Entries(acp.LastIndex).VarNumber, acp.NormalColor, cts_color, acp.TextColor, cts_color, Crdat, prcn)
                         If stp = 1 Then
                             ' The back link is recorded only when moving forward, so going back
                             ' does not overwrite the path that was taken.
@@ -435,7 +435,7 @@ Partial Module RuleRunner
                         End If
                         Call FocusControl(acp.Entries(acp.QuesCounter).VarNumber, Crdat, prcn)
                         acp.LastIndex = acp.QuesCounter      'resets last question displayed
-                        Call DoVarDisp(acp.Entries(acp.QuesCounter).VarNumber, acp.HighlightColor, acp.NormalColor, acp.HighlightColor, acp.TextColor, Crdat, prcn)
+                        Call ColorSelected(acp.Entries(acp.QuesCounter).VarNumber, acp.HighlightColor, acp.NormalColor, acp.HighlightColor, acp.TextColor, Crdat, prcn)
                     Else
                         q_found = 1
                     End If
@@ -463,13 +463,13 @@ Partial Module RuleRunner
                     If gts = 0 Then       'logic condition was false
                         q_found = 1     ' continue to find the next question
                     ElseIf Crdat(acp.Entries(acp.QuesCounter).VarNumber).IsAsked = 1 Then
-                        Call DoVarDisp(acp.Entries(acp.LastIndex).VarNumber, acp.NormalColor, cts_color, acp.TextColor, cts_color, Crdat, prcn)
+                        Call ColorSelected(acp.Entries(acp.LastIndex).VarNumber, acp.NormalColor, cts_color, acp.TextColor, cts_color, Crdat, prcn)
                         If stp = 1 Then
                             acp.Entries(acp.QuesCounter).LastIndex = acp.LastIndex
                         End If
                         Call FocusControl(acp.Entries(acp.QuesCounter).VarNumber, Crdat, prcn)
                         acp.LastIndex = acp.QuesCounter      'resets last question displayed
-                        Call DoVarDisp(acp.Entries(acp.QuesCounter).VarNumber, acp.HighlightColor, acp.NormalColor, acp.HighlightColor, acp.TextColor, Crdat, prcn)
+                        Call ColorSelected(acp.Entries(acp.QuesCounter).VarNumber, acp.HighlightColor, acp.NormalColor, acp.HighlightColor, acp.TextColor, Crdat, prcn)
                     Else
                         q_found = 1
                     End If
