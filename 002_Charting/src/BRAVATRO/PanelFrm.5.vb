@@ -83,7 +83,7 @@ Partial Public NotInheritable Class PanelFrm
 
                     ' The choice is recorded in the macro and the recent list before the procedure
                     ' runs, so a cancelled run is recorded as well.
-                    MacroRecorder.Record(ProcIdNum)
+                    MacroRecorder.RecordCommand(ProcIdNum)
                     FavoritesModule.PushRecentItem(ProcIdNum)
 
                     ' DoEvents above lets pending messages through, and Cursor.Current lasts only
@@ -212,7 +212,7 @@ Partial Public NotInheritable Class PanelFrm
                             Dim McNemarsTest As New Procedure038Runner
                             McNemarsTest.Run(ProcIdNum, Records, Me)
                         Case 39
-                            Dim ContingencyTable As New ForecastReport
+                            Dim ContingencyTable As New ARIMA11
                             ContingencyTable.Run(ProcIdNum, Records, Me)
                         Case 40
                             Dim RegDiagnostics As New ForecastCalculator
@@ -516,7 +516,7 @@ Partial Public NotInheritable Class PanelFrm
                             Dim IPLShwartsXbarS As New Procedure186Runner
                             IPLShwartsXbarS.Run(ProcIdNum, Records, Me)
                         Case 187
-                            Dim IPVCusum As New XbarChartBuilder
+                            Dim IPVCusum As New CapabilityAnalyzer
                             IPVCusum.Run(ProcIdNum, Records, Me)
                         Case 201
                             Dim SPC_COC_cdlist As New Procedure201Runner
@@ -870,7 +870,7 @@ Partial Public NotInheritable Class PanelFrm
                             ReportPrinter.RefreshPageStatus(False)
                             ' ProcForms must hold a form at index ProcIdNum. It is only touched
                             ' when output is not suppressed.
-                            ReportSettings.ProcForms(ProcIdNum).Focus()
+                            ReportSettings.MainPanelForms(ProcIdNum).Focus()
                         End If
                         RichTextHelper.AppendNote(RichTextBox_Notes, StringTable2.GetText(400337))
                     ElseIf ReportSettings.DownloadFlag Then
@@ -882,7 +882,7 @@ Partial Public NotInheritable Class PanelFrm
                         RichTextHelper.AppendNote(RichTextBox_Notes, StringTable2.GetText(400430))
                     ElseIf Not ReportSettings.SuppressOutput Then
                         ReportPrinter.RefreshPageStatus(False)
-                        ReportSettings.ProcForms(ProcIdNum).Focus()
+                        ReportSettings.MainPanelForms(ProcIdNum).Focus()
                         RichTextHelper.AppendNote(RichTextBox_Notes, StringTable2.GetText(400517))
                     Else
                         ' Suppressed output still gets a note, but the page status is not
