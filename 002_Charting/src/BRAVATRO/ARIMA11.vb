@@ -376,5 +376,32 @@ Partial Public NotInheritable Class ARIMA11
             Next
         End If
     End Sub
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        ReportSections = Records
+        OwnerPanel = Frm
+        InitializeSeries()
+        InitializeStrings()
+        ComputeAutocorrelations()
+        WriteAcfReport()
+        WriteResidualReport()
+        FitModel()
+        EstimateTrend()
+        ApplyDifferencing()
+        EstimateModel()
+        WriteReport()
+        WriteReportHeader()
+        WriteMatrixTable()
+        WriteCoefficientRows()
+        BuildPlotData()
+        BuildResidualPlot()
+        WriteFirstSection()
+        WriteSecondSection()
+    End Sub
 End Class
 End Namespace

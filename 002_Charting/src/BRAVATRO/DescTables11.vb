@@ -1403,5 +1403,16 @@ Partial Public NotInheritable Class DescTables11
         Next
     End Sub
 
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold.
+    ''' The steps that build this procedure's input for the parts below are not in the files, so
+    ''' after taking its inputs it starts nothing, like an id with no case.
+    ''' </summary>
+    Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        varTable = Records
+        panel = Frm
+    End Sub
 End Class
 End Namespace

@@ -426,5 +426,16 @@ Partial Public NotInheritable Class GeoRegCode
         _labelTexts(37) = StringTable2.GetText(960811)
     End Sub
 
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        _dataRecords = Records
+        _panelForm = Frm
+        LoadLabelTexts()
+    End Sub
 End Class
 End Namespace

@@ -290,5 +290,18 @@ Public NotInheritable Class LP11Code
         ReportPrinter.Commit(Section2)
         Array.Clear(CMat, 0, CMat.Length)
     End Sub
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        FieldTable = Records
+        Panel = Frm
+        LP11_1()
+        LP11_2()
+        LP11_3()
+    End Sub
 End Class
 End Namespace

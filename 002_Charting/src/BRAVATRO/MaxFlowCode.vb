@@ -552,6 +552,20 @@ Public NotInheritable Class MaxFlowCode
 
 #End Region
 
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        FieldTable = Records
+        Form1 = Frm
+        CheckData()
+        DataSolver()
+        Outputs()
+        Outputs2()
+    End Sub
 End Class
 
 

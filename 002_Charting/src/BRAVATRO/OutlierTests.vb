@@ -508,5 +508,21 @@ Public NotInheritable Class OutlierTests
 
 #End Region
 
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold.
+    ''' The values are collected by the group variable when one is chosen, else each variable is
+    ''' its own group.
+    ''' </summary>
+    Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        FieldTable = Records
+        panelForm = Frm
+        If groupVarNo > 0 Then
+            CollectByGroupVariable()
+        Else
+            CollectByVariable()
+        End If
+    End Sub
 End Class
 End Namespace

@@ -48,5 +48,17 @@ Partial Public NotInheritable Class Prop2Inference2014
 
 #End Region
 
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        _cellRows = Records
+        _panel = Frm
+        ConfigureCrossTab()
+        BuildReport2()
+    End Sub
 End Class
 End Namespace

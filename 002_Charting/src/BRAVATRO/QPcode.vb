@@ -506,5 +506,19 @@ Public NotInheritable Class QPcode
 
 
     End Sub 'end of Residual Matrix
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        FieldTable = Records
+        MainPanel = Frm
+        MeanStd_Var()
+        cMatTrx1()
+        cMatTrx3()
+        cMatTrx5()
+    End Sub
 End Class
 End Namespace

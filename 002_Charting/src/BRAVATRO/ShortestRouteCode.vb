@@ -533,5 +533,19 @@ Public NotInheritable Class ShortestRouteCode
         Call Charting.ReportPrinter.Commit(Section2)
     End Sub
 #End Region
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        FieldTable = Records
+        Pan = Frm
+        CalcMain()
+        SolveLinearProgram()
+        PrintRouteReport()
+        PrintArcReport()
+    End Sub
 End Class
 End Namespace

@@ -307,5 +307,27 @@ Partial Friend NotInheritable Class ActiveSetSolver
     End Sub
 
 #End Region
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        Entries = Records
+        Panel = Frm
+        CheckTrailingSentinels()
+        CollectValidValues()
+        LoadVariables()
+        BuildLabelRows()
+        BuildPlotParameters()
+        UpdateBounds()
+        Solve()
+        ApplyBands()
+        BuildSystemMatrix()
+        RunIterations()
+        WriteSummaryPage()
+        WriteMatrixTable()
+    End Sub
 End Class
 End Namespace

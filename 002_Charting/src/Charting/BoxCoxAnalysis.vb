@@ -563,5 +563,17 @@ After:
         ShapiroWilkHelper.ComputeSpread(BoxCox1.N, BoxCox1.YLambda, BoxCox1.SWilk, BoxCox1.SWilkProb, SWError)
     End Sub
 
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        McA = Records
+        PF = Frm
+        BCCompute()
+        BCScatterPlot()
+    End Sub
 End Class
 End Namespace

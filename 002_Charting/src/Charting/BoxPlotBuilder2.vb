@@ -338,5 +338,19 @@ Partial Friend NotInheritable Class BoxPlotBuilder2
 
 #End Region
 
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        _columns = Records
+        _panel = Frm
+        ReadGroupedRows()
+        ReadFactorGroups()
+        RunBoxPlotAnalysis()
+        BuildLayout()
+    End Sub
 End Class
 End Namespace

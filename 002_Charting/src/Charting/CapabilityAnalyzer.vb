@@ -352,5 +352,21 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _pValue As Double
     Dim _outputIndex As Integer
     Dim _outputName As String
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        _chartRecords = Records
+        _panelForm = Frm
+        BuildReport3()
+        ComputeChartData()
+        ComputeLimits()
+        RenderCharts()
+        RecalculateXbarAndRange()
+        FillReportHeader()
+    End Sub
 End Class
 End Namespace

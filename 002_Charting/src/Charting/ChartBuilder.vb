@@ -333,5 +333,19 @@ Partial Friend NotInheritable Class ChartBuilder
 	Private _label As String
 	Private _historyLength As Integer
 	Private _historyCapacity As Integer
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        _axisSettings = Records
+        _panelForm = Frm
+        SetReportHeader()
+        BuildReport()
+        ComputeControlLimits()
+        ComputeXbarStatistics()
+    End Sub
 End Class
 End Namespace

@@ -352,5 +352,19 @@ Namespace Charting
         Private _sourceIndex As Integer
         Private _sourceCount As Integer
 
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        SubgroupRecords = Records
+        Panel = Frm
+        SetReportTitles()
+        BuildReport()
+        BuildXbarChartData()
+        FillXbarValues()
+    End Sub
     End Class
 End Namespace

@@ -676,5 +676,19 @@ Partial Friend NotInheritable Class ChartReportBuilder3
     Dim Lag As Integer ' linear covariates
 
 
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        GridCells = Records
+        _panel = Frm
+        SetPttTitleLines()
+        BuildReport()
+        BuildChartData()
+        FillChartColumns()
+    End Sub
 End Class
 End Namespace

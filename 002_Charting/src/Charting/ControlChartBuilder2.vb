@@ -343,5 +343,19 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 	Private _caption As String
 	Private _printCopies As Integer
 	Private _exportFormat As Integer
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        _dataItems = Records
+        _panelForm = Frm
+        SetTitleLines()
+        BuildReport()
+        BuildChart()
+        FillXbarValues()
+    End Sub
 End Class
 End Namespace

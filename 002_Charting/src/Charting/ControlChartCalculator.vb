@@ -312,5 +312,20 @@ Partial Friend NotInheritable Class ControlChartCalculator
 	Private Version As Integer
 	Private Build As Integer
 	
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        ControlCharts = Records
+        _panelForm = Frm
+        SetTitleBlock()
+        BuildReportPages()
+        Build2()
+        ComputeXbarLimits()
+        ComputeSubgroupStatistics()
+    End Sub
 End Class
 End Namespace

@@ -674,5 +674,19 @@ Friend NotInheritable Class CorrelationAnalysis
         ReportPrinter.SetTabStops(rulers(1), 7, 0.5, 1.75, 2.75, 3.75, 4.75, 5.75, 6.75, 0, 0, 0, 0, 0, 0, 0)
         ReportPrinter.SetTabStops(rulers(2), 7, 0.5, 1.75, 2.75, 3.75, 4.75, 5.75, 6.75, 0, 3, 3, 3, 3, 3, 3)
     End Sub
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        dataRecords = Records
+        panel = Frm
+        SetRulers()
+        WriteReport()
+        ComputeSpearman()
+        ComputePearson()
+    End Sub
 End Class
 End Namespace

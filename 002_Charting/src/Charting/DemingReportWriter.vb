@@ -81,5 +81,18 @@ Partial Friend NotInheritable Class DemingReportWriter
 	
 	Private _storage As StatTypes.StorageType
 	
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        _columnDefinitions = Records
+        _panelForm = Frm
+        RunRegression()
+        WriteSupportVectors()
+        WriteGroupedReport()
+    End Sub
 End Class
 End Namespace

@@ -306,5 +306,17 @@ Partial Friend NotInheritable Class DescriptiveStatistics
             ChartHelpers.ShowScatterPlot(InParms, Arrays, ResultCode, Labels, Me.ParameterRows(147).Settings(0), Me.Panel)
         End If
     End Sub
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        ParameterRows = Records
+        Panel = Frm
+        LoadVariableData()
+        RefreshReport()
+    End Sub
 End Class
 End Namespace

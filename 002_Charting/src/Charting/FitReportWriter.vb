@@ -222,5 +222,16 @@ NotInheritable Partial Friend Class FitReportWriter
         d.Iteration = 0
     End Sub
 
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        Cells = Records
+        _panelForm = Frm
+        InitLabels()
+    End Sub
 End Class
 End Namespace

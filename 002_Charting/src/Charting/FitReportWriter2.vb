@@ -240,5 +240,16 @@ Partial Friend NotInheritable Class FitReportWriter2
     d.Iteration = 0
   End Sub
 
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        _settingCells = Records
+        _panelForm = Frm
+        InitializeLabels()
+    End Sub
 End Class
 End Namespace

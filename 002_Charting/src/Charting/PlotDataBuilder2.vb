@@ -167,5 +167,22 @@ Friend NotInheritable Class PlotDataBuilder2
     End Sub
 #End Region
 
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold.
+    ''' PlotNo picks the step in the order the fragment holds them (49: side-by-side plots, 50: the
+    ''' iterated plot); ModeNo (0 or 2) is BEN, which factor the plots run over.
+    ''' </summary>
+    Public Sub Run(ByVal PlotNo As Integer, ByVal ModeNo As Integer, ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        dataRecords = Records
+        panel = Frm
+        BEN = ModeNo
+        If PlotNo = 49 Then
+            RunSideBySidePlot()
+        Else
+            IteratedSideBySidePlot()
+        End If
+    End Sub
 End Class
 End Namespace

@@ -1124,5 +1124,23 @@ Friend NotInheritable Class ProfileReport
         Call ReportPrinter.SetTabStopsWide(rulers(9), 8, 0.5, 0.85, 2.4, 3.1, 3.95, 4.95, 5.55, 6.45, _
         0, 0, 3, 0, 0, 3, 0, 3)
     End Sub
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        dataRecords = Records
+        panel = Frm
+        PrepareSearch()
+        InitializeModel()
+        DefineRulers()
+        LocateOptimum()
+        PrintModelTitle()
+        RunStep()
+        ComputeMoments()
+        PrintHeadings()
+    End Sub
 End Class
 End Namespace

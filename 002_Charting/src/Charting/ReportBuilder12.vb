@@ -345,5 +345,23 @@ Partial Friend NotInheritable Class ReportBuilder12
     Dim IntOption115 As Integer
     Dim IntOption116 As Integer
     Dim IntOption117 As Integer
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        GraphItemArray = Records
+        _panelForm = Frm
+        ConfigureContourPlot()
+        WriteNotes()
+        RunContourCalculation()
+        BackSubstitute()
+        Run()
+        RunAnalysis()
+        ComputeRankStatistics()
+        WriteReport2()
+    End Sub
 End Class
 End Namespace

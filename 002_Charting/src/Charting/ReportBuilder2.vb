@@ -264,5 +264,34 @@ Partial Friend NotInheritable Class ReportBuilder2
     Private _footerLabels() As String
     Private _textsC() As String
     Private Values() As Double
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        ResultRows = Records
+        _panelForm = Frm
+        ValidateInputs()
+        Fit()
+        BuildFirstScatterPlot()
+        BuildSecondScatterPlot()
+        ComputeEigenSystem()
+        ComputeStatistics()
+        FillNoteStatistics()
+        WriteDataTable()
+        WriteSummarySection()
+        WriteHeaderPage()
+        WriteDetailPage()
+        WriteSummaryPage()
+        FillSummaryPage()
+        FillShortPage()
+        FillDetailPage()
+        RenderMainReport()
+        RenderNotesReport()
+        BuildSummaryTable()
+        BuildFormattedRows()
+    End Sub
 End Class
 End Namespace

@@ -377,5 +377,20 @@ Partial Friend NotInheritable Class ReportBuilder3
     End Sub
 
 
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        _plotSeriesArray = Records
+        OutputPanel = Frm
+        BuildSubMatrices()
+        OrthogonalizeBasis()
+        DecomposeMatrix()
+        BuildReport()
+        BuildFactorLabels()
+    End Sub
 End Class
 End Namespace

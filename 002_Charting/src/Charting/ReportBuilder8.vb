@@ -170,5 +170,28 @@ Partial Friend NotInheritable Class ReportBuilder8
     Private Exponent As Double
 #End Region
 
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        Tags = Records
+        Panel = Frm
+        ConfigureRuler()
+        BuildReport()
+        BuildTitleSection()
+        BuildReport4()
+        BuildReport3()
+        BuildSectionLayout()
+        BuildScatterPlot()
+        BuildProbPlot()
+        BuildCoordinatePlot()
+        BuildSumDiffPlot()
+        BuildPlotForms()
+        WriteReport()
+        BuildReport2()
+    End Sub
 End Class
 End Namespace

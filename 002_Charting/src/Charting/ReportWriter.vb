@@ -241,5 +241,27 @@ Partial Friend NotInheritable Class ReportWriter
     ''' </summary>
     Dim _panel As BRAVATRO.PanelFrm
 
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        ApplicationContexts = Records
+        _panel = Frm
+        ReadSettings()
+        InitializeLevels()
+        ComputeStatistics()
+        ComputeAdjustments()
+        BuildSummarySection()
+        BuildDetailSection()
+        WriteReport()
+        GenerateReport()
+        BuildBoxPlotData()
+        WriteSectionHeader()
+        BuildSalePriceChart()
+        WriteSalePriceHeader()
+    End Sub
 End Class
 End Namespace
