@@ -157,5 +157,15 @@ Partial Public NotInheritable Class GridForm
 
 #End Region
 
+
+    ''' <summary>Disables the menus while a procedure runs (PanelFrm.RunProcedure).</summary>
+    Friend Sub DisableOptions()
+        Me.MenuStrip1.Enabled = False
+    End Sub
+
+    ''' <summary>Enables the menus again when the procedure has run.</summary>
+    Friend Sub EnableOptions()
+        Me.MenuStrip1.Enabled = True
+    End Sub
 End Class
 End Namespace

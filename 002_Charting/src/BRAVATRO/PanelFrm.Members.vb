@@ -2,6 +2,12 @@ Namespace BRAVATRO
 Partial Public NotInheritable Class PanelFrm
     Inherits System.Windows.Forms.Form
 
+    ''' <summary>
+    ''' False while a procedure runs from the panel: RunProcedure clears it at the start of a run
+    ''' and ReportPrinter sets it again when the output is ready, as on the output window.
+    ''' </summary>
+    Public ProcNotRunning As Boolean = True
+
     ''' <summary>Checks the check box of field item (ButtonGridClick's select-all buttons).</summary>
     Private Sub CheckItem(ByVal item As Integer)
         Checkbox1(item).Checked = True

@@ -12,4 +12,12 @@ Partial Module AppContext
         End Function
     End Class
 End Module
+Partial Module ReportSettings
+    ''' <summary>The window whose menus are disabled while a procedure runs: the main window.</summary>
+    Public ReadOnly Property MenuForm As BRAVATRO.GridForm
+        Get
+            Return AppContext.ChartFormFactory.GetMainForm()
+        End Get
+    End Property
+End Module
 End Namespace
