@@ -379,29 +379,29 @@ Partial Public NotInheritable Class ARIMA11
 
     ''' <summary>
     ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
-    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
-    ''' their order (reading and set-up first).
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold:
+    ''' set-up first, then the computation, then the report and the plots.
     ''' </summary>
     Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         ReportSections = Records
         OwnerPanel = Frm
-        InitializeSeries()
         InitializeStrings()
-        ComputeAutocorrelations()
-        WriteAcfReport()
-        WriteResidualReport()
-        FitModel()
+        InitializeSeries()
         EstimateTrend()
         ApplyDifferencing()
+        ComputeAutocorrelations()
+        WriteAcfReport()
+        FitModel()
         EstimateModel()
-        WriteReport()
         WriteReportHeader()
+        WriteReport()
         WriteMatrixTable()
         WriteCoefficientRows()
-        BuildPlotData()
-        BuildResidualPlot()
         WriteFirstSection()
         WriteSecondSection()
+        WriteResidualReport()
+        BuildPlotData()
+        BuildResidualPlot()
     End Sub
 End Class
 End Namespace

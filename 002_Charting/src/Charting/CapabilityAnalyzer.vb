@@ -355,18 +355,18 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 
     ''' <summary>
     ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
-    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
-    ''' their order (reading and set-up first).
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold:
+    ''' set-up first, then the computation, then the report and the plots.
     ''' </summary>
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         _chartRecords = Records
         _panelForm = Frm
-        BuildReport3()
-        ComputeChartData()
-        ComputeLimits()
-        RenderCharts()
-        RecalculateXbarAndRange()
         FillReportHeader()
+        ComputeChartData()
+        RecalculateXbarAndRange()
+        ComputeLimits()
+        BuildReport3()
+        RenderCharts()
     End Sub
 End Class
 End Namespace

@@ -92,11 +92,17 @@ Partial Friend NotInheritable Class DescriptiveStats
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         _annotations = Records
         _panel = Frm
-        UpdateNodes()
-        BuildTable()
-        BuildReport()
-        BuildPrimaryReport()
-        BuildSecondaryReport()
+        ' One pass per displayed column: the column is computed, then its sections are written.
+        For d As Integer = 1 To _passCount
+            ApplyVariableFormat(d)
+            If _errorMessage = "" Then
+                UpdateNodes()
+                BuildTable()
+                BuildReport()
+                BuildPrimaryReport()
+                BuildSecondaryReport()
+            End If
+        Next d
     End Sub
 End Class
 End Namespace
