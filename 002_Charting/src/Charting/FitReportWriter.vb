@@ -231,7 +231,31 @@ NotInheritable Partial Friend Class FitReportWriter
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         Cells = Records
         _panelForm = Frm
+        ' The fit record carries the settings read from the cells through the fit to the report.
+        Dim fit As CurveFit.CFitType
+        Dim residualFit As CurveFit.CFitType
+        Dim errorCode As Integer
         InitLabels()
+        LoadSettings(fit)
+        ' A setting that failed its range check ends the run with its message in FormError.
+        If fit.FormError <> "" Then Exit Sub
+        LoadFitTransforms(fit)
+        InitializeFit(fit)
+        SetupFitParameters(fit)
+        InitializeFitArrays(fit)
+        BuildModelStrings(fit)
+        BuildModelString(fit)
+        ApplyBounds(fit)
+        RunSweep(fit)
+        RunMarquardtIterations(fit)
+        SetPlotTitles(fit)
+        StoreResults(fit)
+        ' The residual reports use the fit of the absolute transformed residuals, when it can be made.
+        CopyFitData(fit, residualFit, errorCode)
+        If errorCode = 0 Then
+            WriteNormalityTest(fit, residualFit)
+            WriteResidualReport(fit, residualFit)
+        End If
     End Sub
 End Class
 End Namespace
