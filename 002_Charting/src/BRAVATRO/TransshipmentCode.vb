@@ -549,6 +549,7 @@ Namespace BRAVATRO
         FieldTable = Records
         PanelFrm = Frm
         ReadData()
+        Solve()
         PrintNodeSummary()
         PrintFlows()
         PrintArcs()
