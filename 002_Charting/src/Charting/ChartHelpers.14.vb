@@ -189,16 +189,16 @@ Partial Module ChartHelpers
         If plot.DataBar(0).Active <> 0 And plotType = 24 Then
             ' DataBar 0 and 1 are set up with direction 0, and 2 and 3 with direction 1. Each bars
             ' and barGroups array is filled for numGroups groups and later indexed by grp.
-            Call AxisGeometry.InitDataBars(0, numGroups, plot.DataBar(0), bars0, barGroups0, plot.Symbols)
+            Call AxisGeometry.SetupBarLines(0, numGroups, plot.DataBar(0), bars0, barGroups0, plot.Symbols)
         End If
         If plot.DataBar(1).Active <> 0 And plotType = 24 Then
-            Call AxisGeometry.InitDataBars(0, numGroups, plot.DataBar(1), bars1, barGroups1, plot.Symbols)
+            Call AxisGeometry.SetupBarLines(0, numGroups, plot.DataBar(1), bars1, barGroups1, plot.Symbols)
         End If
         If plot.DataBar(2).Active <> 0 And plotType = 24 Then
-            Call AxisGeometry.InitDataBars(1, numGroups, plot.DataBar(2), bars2, barGroups2, plot.Symbols)
+            Call AxisGeometry.SetupBarLines(1, numGroups, plot.DataBar(2), bars2, barGroups2, plot.Symbols)
         End If
         If plot.DataBar(3).Active <> 0 And plotType = 24 Then
-            Call AxisGeometry.InitDataBars(1, numGroups, plot.DataBar(3), bars3, barGroups3, plot.Symbols)
+            Call AxisGeometry.SetupBarLines(1, numGroups, plot.DataBar(3), bars3, barGroups3, plot.Symbols)
         End If
 
         'Prepare Data Tick
@@ -275,9 +275,9 @@ Partial Module ChartHelpers
                                 halfWidth = CInt(plot.Axis(0).Line.Group(0).Style.Width / 2)
                             End If
                             If xVal <= plot.Axis(3).Ref.Maximum Then
-                                Call AxisGeometry.DrawDataBar(0, grp, ptX, boundX1, pxMax, ptY, pyMin, pyMax, plot.Axis(0).Line.Group(0).Style.Width, plot.Axis(0).Line.Active, plot.DataBar(0), bars0(grp), barGroups0(grp), gr)
+                                Call AxisGeometry.DrawBar(0, grp, ptX, boundX1, pxMax, ptY, pyMin, pyMax, plot.Axis(0).Line.Group(0).Style.Width, plot.Axis(0).Line.Active, plot.DataBar(0), bars0(grp), barGroups0(grp), gr)
                             Else
-                                Call AxisGeometry.DrawDataBar(0, grp, boundX2, boundX1, boundX2, ptY, pyMin, pyMax, plot.Axis(0).Line.Group(0).Style.Width, plot.Axis(0).Line.Active, plot.DataBar(0), bars0(grp), barGroups0(grp), gr)
+                                Call AxisGeometry.DrawBar(0, grp, boundX2, boundX1, boundX2, ptY, pyMin, pyMax, plot.Axis(0).Line.Group(0).Style.Width, plot.Axis(0).Line.Active, plot.DataBar(0), bars0(grp), barGroups0(grp), gr)
                             End If
                         End If
                     End If
@@ -290,9 +290,9 @@ Partial Module ChartHelpers
                                 halfWidth = CInt(plot.Axis(1).Line.Group(0).Style.Width / 2)
                             End If
                             If xVal >= plot.Axis(3).Ref.Minimum Then
-                                Call AxisGeometry.DrawDataBar(1, grp, ptX, pxMin, boundX2, ptY, pyMin, pyMax, plot.Axis(1).Line.Group(0).Style.Width, plot.Axis(1).Line.Active, plot.DataBar(1), bars1(grp), barGroups1(grp), gr)
+                                Call AxisGeometry.DrawBar(1, grp, ptX, pxMin, boundX2, ptY, pyMin, pyMax, plot.Axis(1).Line.Group(0).Style.Width, plot.Axis(1).Line.Active, plot.DataBar(1), bars1(grp), barGroups1(grp), gr)
                             Else
-                                Call AxisGeometry.DrawDataBar(1, grp, boundX1, boundX1, boundX2, ptY, pyMin, pyMax, plot.Axis(1).Line.Group(0).Style.Width, plot.Axis(1).Line.Active, plot.DataBar(1), bars1(grp), barGroups1(grp), gr)
+                                Call AxisGeometry.DrawBar(1, grp, boundX1, boundX1, boundX2, ptY, pyMin, pyMax, plot.Axis(1).Line.Group(0).Style.Width, plot.Axis(1).Line.Active, plot.DataBar(1), bars1(grp), barGroups1(grp), gr)
                             End If
                         End If
                     End If
@@ -305,9 +305,9 @@ Partial Module ChartHelpers
                                 halfWidth = CInt(plot.Axis(2).Line.Group(0).Style.Width / 2)
                             End If
                             If yVal >= plot.Axis(0).Ref.Minimum Then
-                                Call AxisGeometry.DrawDataBar(2, grp, ptX, pxMin, pxMax, ptY, pyMin, boundY2, plot.Axis(2).Line.Group(0).Style.Width, plot.Axis(2).Line.Active, plot.DataBar(2), bars2(grp), barGroups2(grp), gr)
+                                Call AxisGeometry.DrawBar(2, grp, ptX, pxMin, pxMax, ptY, pyMin, boundY2, plot.Axis(2).Line.Group(0).Style.Width, plot.Axis(2).Line.Active, plot.DataBar(2), bars2(grp), barGroups2(grp), gr)
                             Else
-                                Call AxisGeometry.DrawDataBar(2, grp, ptX, pxMin, pxMax, boundY1, boundY1, boundY2, plot.Axis(2).Line.Group(0).Style.Width, plot.Axis(2).Line.Active, plot.DataBar(2), bars2(grp), barGroups2(grp), gr)
+                                Call AxisGeometry.DrawBar(2, grp, ptX, pxMin, pxMax, boundY1, boundY1, boundY2, plot.Axis(2).Line.Group(0).Style.Width, plot.Axis(2).Line.Active, plot.DataBar(2), bars2(grp), barGroups2(grp), gr)
                             End If
                         End If
                     End If
@@ -319,9 +319,9 @@ Partial Module ChartHelpers
                                 halfWidth = CInt(plot.Axis(3).Line.Group(0).Style.Width / 2)
                             End If
                             If yVal <= plot.Axis(0).Ref.Maximum Then
-                                Call AxisGeometry.DrawDataBar(3, grp, ptX, pxMin, pxMax, ptY, boundY1, pyMax, plot.Axis(3).Line.Group(0).Style.Width, plot.Axis(3).Line.Active, plot.DataBar(3), bars3(grp), barGroups3(grp), gr)
+                                Call AxisGeometry.DrawBar(3, grp, ptX, pxMin, pxMax, ptY, boundY1, pyMax, plot.Axis(3).Line.Group(0).Style.Width, plot.Axis(3).Line.Active, plot.DataBar(3), bars3(grp), barGroups3(grp), gr)
                             Else
-                                Call AxisGeometry.DrawDataBar(3, grp, ptX, pxMin, pxMax, boundY2, boundY1, boundY2, plot.Axis(3).Line.Group(0).Style.Width, plot.Axis(3).Line.Active, plot.DataBar(3), bars3(grp), barGroups3(grp), gr)
+                                Call AxisGeometry.DrawBar(3, grp, ptX, pxMin, pxMax, boundY2, boundY1, boundY2, plot.Axis(3).Line.Group(0).Style.Width, plot.Axis(3).Line.Active, plot.DataBar(3), bars3(grp), barGroups3(grp), gr)
                             End If
                         End If
                     End If
