@@ -611,5 +611,33 @@ Partial Module LineRenderer
 		DrawStyledLine(5, LineData, box, linePen)
 		Return linePen
 	End Function
+
+	''' <summary>Draws the line from (px1, py1) to (px2, py2) in the current group's format of LineData.</summary>
+	Friend Sub DrawLine(ByVal Direction As Integer, ByVal px1 As Integer, ByVal py1 As Integer, ByVal px2 As Integer, ByVal py2 As Integer, ByVal LineData As LineGroupsStructure, ByRef g As System.Drawing.Graphics)
+		DrawSimpleLine(Direction, px1, py1, px2, py2, GetLineFormat(LineData), g)
+	End Sub
+
+	''' <summary>Fills a legend's box (left, right, top, bottom) with its fill at its transparency.</summary>
+	Friend Sub FillLegendArea(ByVal Transparency As Integer, ByVal Fill As FillStructure, ByVal left As Integer, ByVal right As Integer, ByVal top As Integer, ByVal bottom As Integer, ByRef g As System.Drawing.Graphics)
+		If right <= left Or bottom <= top Then Exit Sub
+		Fill.Bounds = New System.Drawing.RectangleF(left, top, right - left, bottom - top)
+		Dim legendBrush As System.Drawing.Brush = Nothing
+		ChartHelpers.CreateFillBrush(AxisRangeCalculator.TransparencyToAlpha(Transparency), 0, Fill, legendBrush)
+		g.FillRectangle(legendBrush, Fill.Bounds)
+		legendBrush.Dispose()
+	End Sub
+
+	''' <summary>Draws a legend's frame around its box (left, right, top, bottom) in the frame's line format.</summary>
+	Friend Sub DrawLegendFrame(ByVal Frame As LineGroupsStructure, ByVal left As Integer, ByVal right As Integer, ByVal top As Integer, ByVal bottom As Integer, ByRef g As System.Drawing.Graphics)
+		Dim corners(4) As System.Drawing.Point
+		corners(0) = New System.Drawing.Point(left, top)
+		corners(1) = New System.Drawing.Point(right, top)
+		corners(2) = New System.Drawing.Point(right, bottom)
+		corners(3) = New System.Drawing.Point(left, bottom)
+		corners(4) = corners(0)
+		Dim bounds As XYMinMaxType
+		bounds.XMin = left : bounds.XMax = right : bounds.YMin = top : bounds.YMax = bottom
+		DrawPolyline(0, GetLineFormat(Frame), 4, corners, bounds, g)
+	End Sub
 End Module
 End Namespace
