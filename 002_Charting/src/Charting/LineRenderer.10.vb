@@ -12,7 +12,7 @@ Partial Module LineRenderer
 
         co.FormatIndex = formatIndex
         co.SeriesIndex = seriesIndex
-        co.InitializeLayout()
+        co.InitForm()
 
         ' My.Forms.TextLayoutFrm is the same default instance held in co, so the scaling applies
         ' to the dialog about to be shown.
@@ -24,8 +24,8 @@ Partial Module LineRenderer
         co.ItemIndex = itemIndex
 
         Dim rr As DialogResult = co.ShowDialog
-        ' IsCancelled, not the DialogResult, decides whether the edit is kept.
-        If co.IsCancelled = False Then
+        ' Cancelled, not the DialogResult, decides whether the edit is kept.
+        If co.Cancelled = False Then
             pieText = co.TextLine _
                                 .Clone()
         Else

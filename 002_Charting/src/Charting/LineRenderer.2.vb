@@ -32,16 +32,16 @@ Partial Module LineRenderer
 			.LineDefaultStyle3DFrmSampleText = SampleText
 		End With
 		With frm
-			.LineDefaultStyle3DLineDatax = LineData.Clone
-			.LineDefaultStyle3DLineAddEndsx = LineAddEnds.Clone
-			.LineDefaultStyle3DFillDatax = FillData.Clone
+			.Line = LineData.Clone
+			.LineAddEnds = LineAddEnds.Clone
+			.Color = FillData.Clone
 			.IsTitle = IsTitle
 			.TitleNo = TitleNumber
 		End With
 		frm.ShowDialog()
-		If Not frm.IsCancelled Then
-			LineData = frm.LineDefaultStyle3DLineDatax.Clone
-			LineAddEnds = frm.LineDefaultStyle3DLineAddEndsx.Clone
+		If Not frm.Cancelled Then
+			LineData = frm.Line.Clone
+			LineAddEnds = frm.LineAddEnds.Clone
 			PaintPreview(LineData, pssButDefaultStyle)
 		Else
 			LineData = SaveLineData.Clone

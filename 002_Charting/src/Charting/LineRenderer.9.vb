@@ -514,13 +514,13 @@ Partial Module LineRenderer
             DpiScaler.ScaleForm(.TextLayoutFrm, False)
         End With
 
-        TextBox.TextFormat = FormatVal.Clone
+        TextBox.TextLine = FormatVal.Clone
         TextBox.LabelText = Txt
         TextBox.CurrentGroup = Chartgroup
         TextBox.ShowDialog()
         If TextBox.Cancelled = False Then
 
-            FormatVal = TextBox.TextFormat.Clone
+            FormatVal = TextBox.TextLine.Clone
         Else
             FormatVal = Save.Clone
         End If
@@ -546,12 +546,12 @@ Partial Module LineRenderer
             DpiScaler.ScaleForm(.TextLayout3DFrm, False)
         End With
 
-        TextBox.TextFormat = FormatVal.Clone
+        TextBox.TextLine = FormatVal.Clone
         TextBox.LabelText = Txt
         TextBox.ShowDialog()
         If TextBox.Cancelled = False Then
 
-            FormatVal = TextBox.TextFormat.Clone
+            FormatVal = TextBox.TextLine.Clone
         Else
             FormatVal = Save.Clone
         End If
