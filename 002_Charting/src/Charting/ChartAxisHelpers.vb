@@ -109,18 +109,18 @@ Partial Module ChartAxisHelpers
     End Function
 
     ''' <summary>
-    ''' The dialog edits a clone of FillBack. The caller's fill is replaced only when DidCancel is
+    ''' The dialog edits a clone of FillBack. The caller's fill is replaced only when Cancelled is
     ''' false, and the form is disposed either way.
     ''' </summary>
     Public Sub ShowFillDialog(ByRef FillBack As ChartStructures.FillStructure)
         Dim Col As DialogResult
 
         Dim f As BRAVATRO.FillColorFrm = AppContext.ChartFormFactory.GetFillColorFrm()
-        f.OriginalBack = CType(FillBack.Clone(), ChartStructures.FillStructure)
+        f.Fill = CType(FillBack.Clone(), ChartStructures.FillStructure)
 
         Col = AppContext.ChartFormFactory.GetFillColorFrm().ShowDialog()
-        If Not AppContext.ChartFormFactory.GetFillColorFrm().DidCancel Then
-            FillBack = CType(AppContext.ChartFormFactory.GetFillColorFrm().OriginalBack.Clone(), ChartStructures.FillStructure)
+        If Not AppContext.ChartFormFactory.GetFillColorFrm().Cancelled Then
+            FillBack = CType(AppContext.ChartFormFactory.GetFillColorFrm().Fill.Clone(), ChartStructures.FillStructure)
 
         End If
 

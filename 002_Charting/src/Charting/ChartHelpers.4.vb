@@ -539,8 +539,8 @@ Partial Module ChartHelpers
 		BorderBoxF.ContextHelpId = helpId
 		Dim dlgRslt As DialogResult = BorderBoxF.ShowDialog
 		
-		' The outcome is read from Cancel_Operation, not from the dialog result.
-		If BorderBoxF.Cancel_Operation Then
+		' The outcome is read from Cancelled, not from the dialog result.
+		If BorderBoxF.Cancelled Then
             borderBox = b.Clone
 		Else
             borderBox = BorderBoxF.DefBorderBox.Clone

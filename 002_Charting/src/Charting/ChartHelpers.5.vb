@@ -14,9 +14,9 @@ Partial Module ChartHelpers
         frm.BorderDotPlot = border.Clone
         frm.ValueCount = count
         frm.ShowDialog()
-        ' The edited copy is kept only when HasChanges is False; any other value puts a clone of
+        ' The edited copy is kept only when Cancelled is False; any other value puts a clone of
         ' the snapshot back into the caller's reference.
-        If frm.HasChanges = False Then
+        If frm.Cancelled = False Then
             border = frm.BorderDotPlot.Clone
         Else
             border = original.Clone
@@ -37,7 +37,7 @@ Partial Module ChartHelpers
         frm.BorderDTrace = border.Clone
         frm.ValueCount = count
         frm.ShowDialog()
-        If frm.HasChanges = False Then
+        If frm.Cancelled = False Then
             border = frm.BorderDTrace.Clone
         Else
             border = original.Clone
@@ -56,7 +56,7 @@ Partial Module ChartHelpers
         frm.BorderHisto = border.Clone
         frm.ValueCount = count
         frm.ShowDialog()
-        If frm.HasChanges = False Then
+        If frm.Cancelled = False Then
             border = frm.BorderHisto.Clone
         Else
             border = original.Clone
@@ -80,7 +80,7 @@ Partial Module ChartHelpers
         frm.Bars = bars.Clone
         frm.ValueCount = count
         frm.ShowDialog()
-        If frm.HasChanges = False Then
+        If frm.Cancelled = False Then
             bars = frm.Bars.Clone
         Else
             bars = original.Clone
@@ -96,7 +96,7 @@ Partial Module ChartHelpers
         frm.Fill = fill.Clone
         frm.ValueCount = count
         frm.ShowDialog()
-        If frm.HasChanges = False Then
+        If frm.Cancelled = False Then
             fill = frm.Fill.Clone
             ' The button preview is restyled only on the kept path; after a restore it keeps its
             ' previous look.
@@ -115,7 +115,7 @@ Partial Module ChartHelpers
         frm.Gradient = gradient.Clone
         frm.ValueCount = count
         frm.ShowDialog()
-        If frm.HasChanges = False Then
+        If frm.Cancelled = False Then
             gradient = frm.Gradient.Clone
             ApplyGradientStyle(1, 0, btn, gradient)
         Else
@@ -136,7 +136,7 @@ Partial Module ChartHelpers
         frm.Fill = fill.Clone
         frm.ValueCount = count
         frm.ShowDialog()
-        If frm.HasChanges = False Then
+        If frm.Cancelled = False Then
             fill = frm.Fill.Clone
             ApplyFillStyle(1, 0, btn, fill)
             ' Set on both branches, so the caller's flag always reflects this call.
@@ -160,7 +160,7 @@ Partial Module ChartHelpers
         frm.Fill = fill.Clone
         frm.ValueCount = count
         frm.ShowDialog()
-        If frm.HasChanges = False Then
+        If frm.Cancelled = False Then
             fill = frm.Fill.Clone
             cancelled = False
         Else
@@ -199,7 +199,7 @@ Partial Module ChartHelpers
                 frm.ThirdValueEdit.Label.Text = StringTable2.GetText(538689)
         End Select
         frm.ShowDialog()
-        If frm.HasChanges = False Then
+        If frm.Cancelled = False Then
             groups = frm.ValueGroups.Clone
         Else
             groups = original.Clone
@@ -225,7 +225,7 @@ Partial Module ChartHelpers
             .Symbol.Fill.Initialize(Color.Black)
         End With
         AppContext.ChartFormFactory.ShapeFrm.ShowDialog()
-        If AppContext.ChartFormFactory.ShapeFrm.HasChanges = False Then
+        If AppContext.ChartFormFactory.ShapeFrm.Cancelled = False Then
             shape = AppContext.ChartFormFactory.ShapeFrm.Symbol.Shape.Clone
         Else
             shape = original.Clone

@@ -58,9 +58,9 @@ Partial Module LineRenderer
         frmFillFormat.ShowTransparency = showTransparency
         frmFillFormat.FormType = formType
         Dim DR As DialogResult = frmFillFormat.ShowDialog()
-        ' The Cancel property decides the outcome, not DR. On accept, the result is read back from
+        ' The Cancelled flag decides the outcome, not DR. On accept, the result is read back from
         ' InitialGroups, which the dialog edits in place.
-        If frmFillFormat.Cancel = False Then
+        If frmFillFormat.Cancelled = False Then
             fillGroups = frmFillFormat.InitialGroups.Clone
         Else
             fillGroups = holdfillgrp.Clone
@@ -89,7 +89,7 @@ Partial Module LineRenderer
         frmFillFormat.AllowMultiple = True
         frmFillFormat.FormType = formType
         Dim DR As DialogResult = frmFillFormat.ShowDialog()
-        If frmFillFormat.Cancel = False Then
+        If frmFillFormat.Cancelled = False Then
             fillGroups = frmFillFormat.InitialGroups.Clone
         Else
             fillGroups = fillgrp.Clone
@@ -221,7 +221,7 @@ Partial Module LineRenderer
         frmFillColor.FormType = formType
         Dim DR As DialogResult = frmFillColor.ShowDialog()
         ' The button preview is redrawn only when the fill was accepted.
-        If frmFillColor.Cancel = False Then
+        If frmFillColor.Cancelled = False Then
             fill = frmFillColor.Fill.Clone
             ChartHelpers.ApplyFillStyle(1, 0, targetButton, fill)
         Else
