@@ -9,6 +9,7 @@ Partial Module AppContext
         Private _gradientFrm As BRAVATRO.GradientFrm
         Private _borderBoxFrm As BRAVATRO.BorderBoxFrm
         Private _shapeFrm As BRAVATRO.ShapeFrm
+        Private _symbolFrm As BRAVATRO.SymbolFrm
 
         ''' <summary>The BorderDotFrm dialog; a new one is made when none is open.</summary>
         Public ReadOnly Property BorderDotFrm As BRAVATRO.BorderDotFrm
@@ -71,6 +72,14 @@ Partial Module AppContext
             Get
                 If _shapeFrm Is Nothing OrElse _shapeFrm.IsDisposed Then _shapeFrm = New BRAVATRO.ShapeFrm
                 Return _shapeFrm
+            End Get
+        End Property
+
+        ''' <summary>The SymbolFrm dialog; a new one is made when none is open.</summary>
+        Public ReadOnly Property SymbolFrm As BRAVATRO.SymbolFrm
+            Get
+                If _symbolFrm Is Nothing OrElse _symbolFrm.IsDisposed Then _symbolFrm = New BRAVATRO.SymbolFrm
+                Return _symbolFrm
             End Get
         End Property
 

@@ -57,7 +57,7 @@ Partial Module ChartHelpers
         result = X.ShowDialog()
         ' On quit the ByRef placement and size get the snapshot back. Otherwise they take whatever
         ' the form holds when it closes.
-        If X.cQuitFlag Then
+        If X.Cancelled Then
             cVarChangedFlag = True
             cTop = cOTop
             cLeft = cOLeft
@@ -102,7 +102,7 @@ Partial Module ChartHelpers
             Dim result As DialogResult
 
             result = .ShowDialog()
-            If .cQuitFlag Then
+            If .Cancelled Then
                 ' A cancel restores the copy taken before the dialog opened.
                 cSymbolIn = cOrigSymbol.Clone
             Else
