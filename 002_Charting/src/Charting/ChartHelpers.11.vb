@@ -31,7 +31,7 @@ Partial Module ChartHelpers
         LinePen.Width = LineGroups.Group(0).Style.Width
         Call ApplyArrowCap(0, LineGroups.Group(0).Style.BeginArrow, LinePen)
         Call ApplyArrowCap(1, LineGroups.Group(0).Style.EndArrow, LinePen)
-        Call SetFormatPattern(LineGroups.Group(0).Style.Pattern.PatternChoice, LinePen)
+        Call ApplyDashPattern(LineGroups.Group(0).Style.Pattern.PatternChoice, LinePen)
 
         ImageAreaGr = New Bitmap(HFTheory, VFTheory)
 
@@ -77,7 +77,7 @@ Partial Module ChartHelpers
         LinePen.Width = LineStructureP.Style.Width
         Call ApplyArrowCap(0, LineStructureP.Style.BeginArrow, LinePen)
         Call ApplyArrowCap(1, LineStructureP.Style.EndArrow, LinePen)
-        Call SetFormatPattern(LineStructureP.Style.Pattern.PatternChoice, LinePen)
+        Call ApplyDashPattern(LineStructureP.Style.Pattern.PatternChoice, LinePen)
 
         ImageAreaGr = New Bitmap(HFTheory, VFTheory)
 

@@ -245,6 +245,12 @@ Partial Module ChartHelpers
         Next
     End Function
 
+    ''' <summary>The fill of group p1 of p2 alone: group 0's fill for use1st, else the group's own.</summary>
+    Public Function ResolveFillGroup(ByVal p1 As Integer, ByVal p2 As ChartStructures.FillGroupsStructure) As ChartStructures.FillStructure
+        If p2.Group(p1).FillType = FillTypeEnum.use1st Then Return CType(p2.Group(0).Fill.Clone, ChartStructures.FillStructure)
+        Return CType(p2.Group(p1).Fill.Clone, ChartStructures.FillStructure)
+    End Function
+
     ''' <summary>
     ''' Any fill type other than the three handled leaves the return value at its default.
     ''' </summary>
@@ -371,6 +377,13 @@ Partial Module ChartHelpers
         End Select
     End Sub
 
+
+    ''' <summary>Sets a line's fill, style and transparency (each copied).</summary>
+    Public Sub CopyLine(ByRef line As ChartStructures.LineStructure, ByVal fill As ChartStructures.FillStructure, ByVal style As ChartStructures.LineStyleStructure, ByVal transparency As Integer)
+        line.Fill = CType(fill.Clone, ChartStructures.FillStructure)
+        line.Style = CType(style.Clone, ChartStructures.LineStyleStructure)
+        line.Transparency = transparency
+    End Sub
 
     ''' <summary>
     ''' The literal bounds assume Row1Count is 120 and Row2Count is 20, while the offsets use the

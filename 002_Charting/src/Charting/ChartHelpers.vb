@@ -107,14 +107,14 @@ Partial Module ChartHelpers
             End With
         End If
 
-        If IsInRange(mode, 0, 2) Then
+        If AxisRangeCalculator.IsWithin(mode, 0, 2) Then
             For index2 = 1 To Tolerances.ButtonLayoutCounts.Row2Count
                 RenderFillPreview(1, imageWidth, imageHeight, Color.LightGray, _
                     Tolerances.ButtonLayoutCounts.Row2(index2), button.DDWT.B(Tolerances.ButtonLayoutCounts.Row1Count + index2).Image)
             Next
         End If
 
-        If IsInRange(mode, 0, 1) Then
+        If AxisRangeCalculator.IsWithin(mode, 0, 1) Then
             For index3 = 1 To Tolerances.ButtonLayoutCounts.Row3Count
                 RenderFillPreview(1, imageWidth, imageHeight, Color.LightGray, _
                     Tolerances.ButtonLayoutCounts.Row3(index3), button.DDWT.B(Tolerances.ButtonLayoutCounts.Row1Count + Tolerances.ButtonLayoutCounts.Row2Count + index3).Image)
