@@ -17,4 +17,14 @@ Public Class ChartAxisScaleTests
         ' A linear axis keeps them.
         Assert.Equal(-5.0, AxisRangeCalculator.TransformValue(-5, 1, 8))
     End Sub
+
+    <Fact>
+    Public Sub TypedTickListIsReadAsSortedNumbers()
+        ' A major tick list typed as "50, 10;  x 30": the word that is no number is left out.
+        Dim count As Integer
+        Dim values() As Double = Nothing
+        ListParser.cMJSortList("50, 10;  x 30", count, values)
+        Assert.Equal(3, count)
+        Assert.Equal({10.0, 30.0, 50.0}, {values(1), values(2), values(3)})
+    End Sub
 End Class
