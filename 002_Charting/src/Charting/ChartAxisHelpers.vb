@@ -2262,7 +2262,7 @@ Partial Module ChartAxisHelpers
                 .Y2 = BY2
             End With
 
-            LineRenderer.DrawStyledLine(LineType, LineRenderer.GetLineFormat(KeyGrp, GrpStruct), TempLine, ThePen)
+            LineRenderer.DrawStyledLine(LineType, LineRenderer.GetLineFormat(GrpStruct, KeyGrp), TempLine, ThePen)
 
             ' The anti-alias mode stays set on the caller's Graphics after return.
             g.SmoothingMode = SmoothingMode.AntiAlias
@@ -2378,7 +2378,7 @@ Partial Module ChartAxisHelpers
                 .Y2 = BY2
             End With
 
-            LineRenderer.DrawStyledLine(Width, LineRenderer.GetLineFormat(KeyGrp, GrpStruct), TempLine, ThePen)
+            LineRenderer.DrawStyledLine(Width, LineRenderer.GetLineFormat(GrpStruct, KeyGrp), TempLine, ThePen)
             g.SmoothingMode = SmoothingMode.AntiAlias
             g.DrawLine(ThePen, BX1, BY1, BX2, BY2)
 
@@ -2505,7 +2505,7 @@ Partial Module ChartAxisHelpers
             .Y2 = BY2
         End With
 
-        LineRenderer.DrawStyledLine(Width, LineRenderer.GetLineFormat(KeyGrp, GrpStruct), TempLine, ThePen)
+        LineRenderer.DrawStyledLine(Width, LineRenderer.GetLineFormat(GrpStruct, KeyGrp), TempLine, ThePen)
         g.SmoothingMode = SmoothingMode.AntiAlias
         g.DrawLine(ThePen, BX1, BY1,
                     BX2, BY2)

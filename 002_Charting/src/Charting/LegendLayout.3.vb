@@ -87,7 +87,7 @@ Partial Module LegendLayout
 					DrawVerticalLabels(plotId, plot.NumLines, plot.Legend, plot.ExtraLines, plot.Line, gr)
 				Case 3
 					'plot the extra symbols
-					DrawExtraSymbols(plotId, plot.Legend, plot.ExtraSymbols, gr)
+					DrawExtraSymbolEntries(plotId, plot.Legend, plot.ExtraSymbols, gr)
 			End Select
 		Next i
 	End Sub
@@ -129,7 +129,7 @@ Partial Module LegendLayout
 					DrawVerticalLabels(plotId, plot.NumLines, plot.Legend, plot.ExtraLines, plot.Line, gr)
 				Case 3
 					'plot the extra symbols
-					DrawExtraSymbols(plotId, plot.Legend, plot.ExtraSymbols, gr)
+					DrawExtraSymbolEntries(plotId, plot.Legend, plot.ExtraSymbols, gr)
 			End Select
 		Next i
 	End Sub

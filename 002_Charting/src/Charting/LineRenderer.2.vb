@@ -639,5 +639,10 @@ Partial Module LineRenderer
 		bounds.XMin = left : bounds.XMax = right : bounds.YMin = top : bounds.YMax = bottom
 		DrawPolyline(0, GetLineFormat(Frame), 4, corners, bounds, g)
 	End Sub
+
+	''' <summary>DrawLegendFrame for a frame whose transparency the caller passes first (it is the frame's own).</summary>
+	Friend Sub DrawLegendFrame(ByVal Transparency As Integer, ByVal Frame As LineGroupsStructure, ByVal left As Integer, ByVal right As Integer, ByVal top As Integer, ByVal bottom As Integer, ByRef g As System.Drawing.Graphics)
+		DrawLegendFrame(Frame, left, right, top, bottom, g)
+	End Sub
 End Module
 End Namespace

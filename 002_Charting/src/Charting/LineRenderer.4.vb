@@ -129,7 +129,7 @@ Namespace Charting
                     ' limits.
                     yStart = yStart + (meta.iExtend(2) + lineInfo.LineAddEnds.AddToStart)
                     yEnd = yEnd - (meta.iExtend(3) + lineInfo.LineAddEnds.AddToEnd)
-                    DrawStyledLine(BRAVATRO.Enums._LineDirection.Vertical, xPixel, yStart, xPixel, yEnd, groupIndex, lineInfo.Line, symbols, gr)
+                    DrawPlotLine(BRAVATRO.Enums._LineDirection.Vertical, xPixel, yStart, xPixel, yEnd, groupIndex, lineInfo.Line, symbols, gr)
                 Case 0
                     Dim xStart As Integer, xEnd As Integer, yPixel As Integer
                     Dim meanY As Double
@@ -143,7 +143,7 @@ Namespace Charting
                     yPixel = CInt(meanY * meta.Slope(meta.iY) + meta.Intercept(meta.iY))
                     xStart = xStart - (meta.iExtend(0) + lineInfo.LineAddEnds.AddToStart)
                     xEnd = xEnd + (meta.iExtend(1) + lineInfo.LineAddEnds.AddToEnd)
-                    DrawStyledLine(BRAVATRO.Enums._LineDirection.Horizontal, xStart, yPixel, xEnd, yPixel, groupIndex, lineInfo.Line, symbols, gr)
+                    DrawPlotLine(BRAVATRO.Enums._LineDirection.Horizontal, xStart, yPixel, xEnd, yPixel, groupIndex, lineInfo.Line, symbols, gr)
             End Select
         End Sub
 
@@ -162,7 +162,7 @@ Namespace Charting
                     yPixel = CInt(yValue * meta.Slope(meta.iY) + meta.Intercept(meta.iY))
                     xStart = xStart - (meta.iExtend(0) + lineInfo.LineAddEnds.AddToStart)
                     xEnd = xEnd + (meta.iExtend(1) + lineInfo.LineAddEnds.AddToEnd)
-                    DrawStyledLine(BRAVATRO.Enums._LineDirection.Horizontal, xStart, yPixel, xEnd, yPixel, groupIndex, lineInfo.Line, symbols, gr)
+                    DrawPlotLine(BRAVATRO.Enums._LineDirection.Horizontal, xStart, yPixel, xEnd, yPixel, groupIndex, lineInfo.Line, symbols, gr)
             End Select
         End Sub
 
@@ -359,7 +359,7 @@ Namespace Charting
                                     ' Only the pixel position of the value is tested against the
                                     ' axis span. The extended ends are not tested.
                                     If AxisRangeCalculator.IsWithin(xPixel, meta.AxisLoc(0), meta.AxisLoc(1)) Then
-                                        DrawLine(3, xPixel, yStart, xPixel, yEnd, .Line, gr)
+                                        DrawSimpleLine(3, xPixel, yStart, xPixel, yEnd, .Line, gr)
                                     End If
                                 End If
                             Case 5
@@ -375,7 +375,7 @@ Namespace Charting
                                     ' AxisLoc(3) and AxisLoc(2) bound the vertical pixel span,
                                     ' matching the order used in the plot-area setup.
                                     If AxisRangeCalculator.IsWithin(yPixel, meta.AxisLoc(3), meta.AxisLoc(2)) Then
-                                        DrawLine(5, xStart, yPixel, xEnd, yPixel, .Line, gr)
+                                        DrawSimpleLine(5, xStart, yPixel, xEnd, yPixel, .Line, gr)
                                     End If
                                 End If
                         End Select
@@ -449,7 +449,7 @@ Namespace Charting
                                             ' pixels as horizontal and the x pixels as vertical.
                                             ' The drawn line is therefore horizontal and uses code
                                             ' 5.
-                                            DrawLine(5, yPixel1, xPixel1, yPixel2, xPixel2, .Line, gr)
+                                            DrawSimpleLine(5, yPixel1, xPixel1, yPixel2, xPixel2, .Line, gr)
                                         End If
                                     End If
 
@@ -477,7 +477,7 @@ Namespace Charting
                                         ' so it is checked against AxisLoc(0) and AxisLoc(1).
                                         If AxisRangeCalculator.IsWithin(yPixel1, bound3, bound4) Then
                                             If AxisRangeCalculator.IsWithin(yPixel2, bound3, bound4) Then
-                                                DrawLine(3, yPixel1, xPixel1, yPixel2, xPixel2, .Line, gr)
+                                                DrawSimpleLine(3, yPixel1, xPixel1, yPixel2, xPixel2, .Line, gr)
                                             End If
                                         End If
                                     End If
@@ -512,7 +512,7 @@ Namespace Charting
                                     bound4 = meta.AxisLoc(2)
                                     If AxisRangeCalculator.IsWithin(xPixel1, bound1, bound2) Then
                                         If AxisRangeCalculator.IsWithin(xPixel2, bound1, bound2) Then
-                                            DrawLine(3, xPixel1, yPixel1, xPixel2, yPixel2, .Line, gr)
+                                            DrawSimpleLine(3, xPixel1, yPixel1, xPixel2, yPixel2, .Line, gr)
                                         End If
                                     End If
 
@@ -535,7 +535,7 @@ Namespace Charting
                                         bound4 = meta.AxisLoc(2)
                                         If AxisRangeCalculator.IsWithin(yPixel1, bound3, bound4) Then
                                             If AxisRangeCalculator.IsWithin(yPixel2, bound3, bound4) Then
-                                                DrawLine(5, xPixel1, yPixel1, xPixel2, yPixel2, .Line, gr)
+                                                DrawSimpleLine(5, xPixel1, yPixel1, xPixel2, yPixel2, .Line, gr)
                                             End If
                                         End If
                                     End If

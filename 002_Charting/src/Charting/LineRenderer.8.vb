@@ -237,7 +237,7 @@ Partial Module LineRenderer
         Dim wgrp As Integer
 
         ' wgrp selects the per-group entry used whenever a source is Multiple.
-        wgrp = GetGroupIndex(fillGroups.Grp, fillGroups.NumGroups())
+        wgrp = GetGroupIndex(fillGroups.Grp, fillGroups.NumGroups)
         ' Group takes the entry at ReportSettings.GroupTypeCount for everything but Fill, then
         ' takes Fill from the line settings. SingleBase uses entry 0, and Multiple uses entry
         ' wgrp. Any other source returns the default value.
@@ -261,7 +261,7 @@ Partial Module LineRenderer
 
         Dim wgrp As Integer
 
-        wgrp = GetGroupIndex(fillGroups.Grp, fillGroups.NumGroups())
+        wgrp = GetGroupIndex(fillGroups.Grp, fillGroups.NumGroups)
         Select Case fillGroups.FormatSource
             Case _ObjectFormatSource.Group
                 GetFillFormat = fillGroups.Group(ReportSettings.GroupTypeCount).Clone
@@ -291,7 +291,7 @@ Partial Module LineRenderer
 
         Dim wgrp As Integer
 
-        wgrp = GetGroupIndex(fillGroups.Grp, fillGroups.NumGroups())
+        wgrp = GetGroupIndex(fillGroups.Grp, fillGroups.NumGroups)
         Select Case fillGroups.FormatSource
             Case _ObjectFormatSource.Group
                 GetFillFormat = fillGroups.Group(ReportSettings.GroupTypeCount).Clone
@@ -328,7 +328,7 @@ Partial Module LineRenderer
 
         Dim wgrp As Integer
 
-        wgrp = GetGroupIndex(fillGroups.Grp, fillGroups.NumGroups())
+        wgrp = GetGroupIndex(fillGroups.Grp, fillGroups.NumGroups)
         Select Case fillGroups.FormatSource
             Case _ObjectFormatSource.Group
                 GetFillFormat = fillGroups.Group(ReportSettings.GroupTypeCount).Clone
@@ -358,7 +358,7 @@ Partial Module LineRenderer
 
         Dim wgrp As Integer
 
-        wgrp = GetGroupIndex(fillGroups.Grp, fillGroups.NumGroups())
+        wgrp = GetGroupIndex(fillGroups.Grp, fillGroups.NumGroups)
         Select Case fillGroups.FormatSource
             Case _ObjectFormatSource.Group
                 GetFillFormat = fillGroups.Group(ReportSettings.GroupTypeCount).Clone
