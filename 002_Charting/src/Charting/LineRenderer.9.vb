@@ -562,5 +562,21 @@ Partial Module LineRenderer
 
 #End Region
 
+
+    ''' <summary>
+    ''' Fills the polygon points(firstIndex) to points(lastIndex) with a fill at a transparency, the fill spread
+    ''' over the points' bounds.
+    ''' </summary>
+    Friend Sub FillPolygon(ByVal firstIndex As Integer, ByVal transparency As Integer, ByVal fill As ChartStructures.FillStructure, ByVal lastIndex As Integer, ByVal points() As System.Drawing.Point, ByVal bounds As ChartStructures.XYMinMaxType, ByRef g As System.Drawing.Graphics)
+        If lastIndex - firstIndex < 2 Then Exit Sub
+        Dim corners(lastIndex - firstIndex) As System.Drawing.Point
+        Array.Copy(points, firstIndex, corners, 0, lastIndex - firstIndex + 1)
+        fill.Bounds = New RectangleF(bounds.XMin, bounds.YMin, Math.Max(1, bounds.XMax - bounds.XMin), Math.Max(1, bounds.YMax - bounds.YMin))
+        Dim brush As System.Drawing.Brush = Nothing
+        ChartHelpers.CreateFillBrush(AxisRangeCalculator.TransparencyToAlpha(transparency), 0, fill, brush)
+        g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+        g.FillPolygon(brush, corners)
+        brush.Dispose()
+    End Sub
 End Module
 End Namespace

@@ -487,7 +487,7 @@ Partial Module LineRenderer
                         End Try
                     End Try
 
-                    DrawCenteredUnicodeText(unicodeBrush, unicodeFont, symbol.Shape.Text, centerX, centerY, gfx)
+                    DrawCenteredText(unicodeBrush, unicodeFont, symbol.Shape.Text, centerX, centerY, gfx)
                     unicodeFont.Dispose()
 
 
@@ -650,5 +650,30 @@ Partial Module LineRenderer
     End Sub
 
 
+
+    ''' <summary>
+    ''' The corners of a regular polygon (or the tips of a star) around (centerX, centerY): count points at the
+    ''' given radius, the first at startAngle degrees (counterclockwise from the right), then every 360 / count.
+    ''' </summary>
+    Friend Sub CalculatePolygonPoints(ByVal count As Integer, ByVal startAngle As Double, ByVal radius As Double, ByVal centerX As Double, ByVal centerY As Double, ByRef points() As PointF)
+        ReDim points(count - 1)
+        For index As Integer = 0 To count - 1
+            Dim angle As Double = startAngle + index * 360.0 / count
+            points(index) = New PointF(CSng(centerX + radius * GeometryUtil.CosDegrees(angle)), CSng(centerY - radius * GeometryUtil.SinDegrees(angle)))
+        Next
+    End Sub
+
+    ''' <summary>Writes text centered on (centerX, centerY).</summary>
+    Friend Sub DrawCenteredText(ByVal brush As Brush, ByVal font As Font, ByVal text As String, ByVal centerX As Single, ByVal centerY As Single, ByRef gfx As Graphics)
+        If String.IsNullOrEmpty(text) Then Exit Sub
+        Dim size As SizeF = gfx.MeasureString(text, font)
+        gfx.DrawString(text, font, brush, centerX - size.Width / 2, centerY - size.Height / 2)
+    End Sub
+
+    ''' <summary>The character code of a font character symbol (shape values above 65535 wrap around).</summary>
+    Friend Function GetSymbolCharCode(ByVal shapeValue As Integer) As Integer
+        If shapeValue > 65535 Then Return shapeValue - 65536
+        Return shapeValue
+    End Function
 End Module
 End Namespace
