@@ -16,4 +16,12 @@ Public Class ChartLineClipTests
         ChartHelpers.ClipSegmentToBounds(10, -20, 90, -5, 0, 0, 100, 100, result, x1, y1, x2, y2)
         Assert.Equal(-1, result)
     End Sub
+
+    <Fact>
+    Public Sub LegendEntriesFillColumnsTopToBottom()
+        ' Two sections of 3 and 4 entries in 3 columns: 3, 3 and the last 1.
+        Dim rows() As Integer = Nothing
+        AxisGeometry.DistributeRows(3, 2, {0, 3, 4}, rows)
+        Assert.Equal({3, 3, 1}, {rows(1), rows(2), rows(3)})
+    End Sub
 End Class

@@ -30,5 +30,24 @@ Partial Module AxisGeometry
             bounds.YMin = Math.Min(bounds.YMin, point.Y) : bounds.YMax = Math.Max(bounds.YMax, point.Y)
         End If
     End Sub
+
+    ''' <summary>
+    ''' Spreads a legend's entries (the entries of its sections 1 to numSections) over its columns, top to bottom
+    ''' and then across: every column but the last holds the same number of rows, the smallest that fits them all.
+    ''' </summary>
+    Public Sub DistributeRows(ByVal numColumns As Integer, ByVal numSections As Integer, ByVal sectionCount() As Integer, ByRef rowsThisColumn() As Integer)
+        Dim total As Integer = 0
+        For section As Integer = 1 To numSections
+            total += sectionCount(section)
+        Next
+        ReDim rowsThisColumn(Math.Max(0, numColumns))
+        If numColumns < 1 Then Exit Sub
+        Dim perColumn As Integer = CInt(Math.Ceiling(total / numColumns))
+        Dim remaining As Integer = total
+        For column As Integer = 1 To numColumns
+            rowsThisColumn(column) = Math.Min(perColumn, remaining)
+            remaining -= rowsThisColumn(column)
+        Next
+    End Sub
 End Module
 End Namespace
