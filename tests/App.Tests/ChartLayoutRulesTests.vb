@@ -1,6 +1,6 @@
 Imports Charting
 
-Public Class ChartLineClipTests
+Public Class ChartLayoutRulesTests
     <Fact>
     Public Sub LineIsCutAtThePlotEdgesAndLinesOutsideAreDropped()
         Dim result, x1, y1, x2, y2 As Integer
