@@ -41,7 +41,7 @@ Partial Module LegendLayout
                 Dim symbol As ChartStructures.SymbolStructure = LineRenderer.GetCurrentSymbol(groupId, symbolGroups)
                 If pass = 1 Then
                     ' Column breaks are only checked in pass 1.
-                    CheckNewColumn(columnEntry, legend.GLab(groupId).NewColumn, legend)
+                    StartNewColumn(columnEntry, legend.GLab(groupId).NewColumn, legend)
                 End If
                 If legend.GLab(groupId).CustomTitle = 1 Then
                     titleLine = CType(legend.GLab(groupId).Title.Clone, ChartStructures.TextLineStructure)

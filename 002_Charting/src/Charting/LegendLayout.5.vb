@@ -77,7 +77,7 @@ Namespace Charting
 
                         If ColumnNum = 1 Then
                             ' The list index is reset only in the measuring pass.
-                            ResetListIndex_2(GLabelTemp, Legend.GLab(GLabel).NewColumn, Legend)
+                            StartNewColumn(GLabelTemp, Legend.GLab(GLabel).NewColumn, Legend)
                         End If
                         If .CustomTitle = 1 Then
                             TLStructTitle = .Title.Clone

@@ -409,5 +409,20 @@ Partial Module LegendLayout
 
 #End Region
 
+
+    ''' <summary>
+    ''' Counts one more legend entry while measuring. An entry marked to start a new column opens a new section
+    ''' (when the current one holds entries); entryInSection is the entry's place in its section.
+    ''' </summary>
+    Friend Sub StartNewColumn(ByRef entryInSection As Integer, ByVal newColumn As Integer, ByRef legend As ChartStructures.LegendType)
+        If legend.SectionCount Is Nothing Then ReDim legend.SectionCount(legend.NumSections)
+        If newColumn <> 0 And entryInSection > 0 Then
+            legend.NumSections += 1
+            ReDim Preserve legend.SectionCount(legend.NumSections)
+            entryInSection = 0
+        End If
+        entryInSection += 1
+        legend.SectionCount(legend.NumSections) = entryInSection
+    End Sub
 End Module
 End Namespace
