@@ -2618,5 +2618,43 @@ Partial Module ChartAxisHelpers
             End If
         End If
     End Sub
+
+    ''' <summary>
+    ''' Gives a text line the layout of another (which layout is active, alignment, margins, rotation, shifts and
+    ''' positions), keeping its own text, font and color.
+    ''' </summary>
+    Public Sub CopyTextLayout(ByVal source As ChartStructures.TextLineStructure, ByRef target As ChartStructures.TextLineStructure)
+        target.LayType = source.LayType
+        target.HortAlign = CopyOf(source.HortAlign)
+        target.VertAlign = CopyOf(source.VertAlign)
+        target.VertPosition = CopyOf(source.VertPosition)
+        target.MarginAbove = CopyOf(source.MarginAbove)
+        target.MarginBelow = CopyOf(source.MarginBelow)
+        target.Rotation = CopyOf(source.Rotation)
+        target.ShiftH = CopyOf(source.ShiftH)
+        target.ShiftV = CopyOf(source.ShiftV)
+        target.LocationH = CopyOf(source.LocationH)
+        target.LocationV = CopyOf(source.LocationV)
+    End Sub
+
+    ''' <summary>The same for the text lines of pie labels.</summary>
+    Public Sub CopyTextLayout(ByVal source As ChartStructures.TextPieLineStructure, ByRef target As ChartStructures.TextPieLineStructure)
+        target.LayType = source.LayType
+        target.HortAlign = CopyOf(source.HortAlign)
+        target.VertAlign = CopyOf(source.VertAlign)
+        target.VertPosition = CopyOf(source.VertPosition)
+        target.MarginAbove = CopyOf(source.MarginAbove)
+        target.MarginBelow = CopyOf(source.MarginBelow)
+        target.Rotation = CopyOf(source.Rotation)
+        target.ShiftH = CopyOf(source.ShiftH)
+        target.ShiftV = CopyOf(source.ShiftV)
+        target.LocationH = CopyOf(source.LocationH)
+        target.LocationV = CopyOf(source.LocationV)
+    End Sub
+
+    Private Function CopyOf(Of T)(ByVal values() As T) As T()
+        If values Is Nothing Then Return Nothing
+        Return CType(values.Clone, T())
+    End Function
 End Module
 End Namespace

@@ -100,9 +100,9 @@ Partial Module LegendLayout
                 If legend.GLab(groupId).CustomLayout = 0 Then
                     ' Without a custom layout the base entry's layout is used. The vertical
                     ' alignment is cleared afterwards whatever the layout sets.
-                    ChartAxisHelpers.ApplyTextLayout(legend.GLab(0).TxT, textLine)
+                    ChartAxisHelpers.CopyTextLayout(legend.GLab(0).TxT, textLine)
                 Else
-                    ChartAxisHelpers.ApplyTextLayout(legend.GLab(groupId).TxT, textLine)
+                    ChartAxisHelpers.CopyTextLayout(legend.GLab(groupId).TxT, textLine)
                 End If
                 'clear vert align
                 textLine.VertAlign(textLine.LayType) = ChartStructures.LabelVerticalAlignmentConstants.cLabLayOptVertAlign0

@@ -102,10 +102,10 @@ Namespace Charting
                         End If
                         If .CustomLayout = 0 Then
                             With TLStructCheck
-                                ChartAxisHelpers.SetNewLayoutText(Legend.GLab(0).TxT, TLStructCheck)
+                                ChartAxisHelpers.CopyTextLayout(Legend.GLab(0).TxT, TLStructCheck)
                             End With
                         Else
-                            ChartAxisHelpers.SetNewLayoutText(.TxT, TLStructCheck)
+                            ChartAxisHelpers.CopyTextLayout(.TxT, TLStructCheck)
                         End If
                         ' Vertical alignment is forced to 0 for the active layout type, whatever
                         ' the copied settings held.
