@@ -824,5 +824,18 @@ Partial Module TextMeasurer
         Width = Width / G.DpiX
         Height = Height / G.DpiY
     End Sub
+
+    ''' <summary>MeasureText for the text line of a pie label.</summary>
+    Friend Sub MeasureText(ByVal TL As ChartStructures.TextPieLineStructure, ByRef Width As Single, ByRef Height As Single, ByVal G As Graphics)
+        Dim Style As FontStyle = FontStyle.Regular
+        If TL.Font.Bold <> 0 Then Style = Style Or FontStyle.Bold
+        If TL.Font.Italics <> 0 Then Style = Style Or FontStyle.Italic
+        If TL.Font.Underline <> 0 Then Style = Style Or FontStyle.Underline
+        Using F As New Font(TL.Font.FontName, CSng(Math.Max(1, TL.Font.Size)), Style)
+            Dim S As SizeF = G.MeasureString(TL.Text, F)
+            Width = S.Width
+            Height = S.Height
+        End Using
+    End Sub
 End Module
 End Namespace

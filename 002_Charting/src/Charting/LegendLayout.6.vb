@@ -117,7 +117,7 @@ Partial Module LegendLayout
         Else
             Pie.LegendLabelsValues.LabelFormat.NumDecimals = Pie.LegendLabelsValues.LabelFormat.NumCustomDecimals
         End If
-        Pie.LegendLabelsValues.LabelFormat.UpdateFormatString()
+        Pie.LegendLabelsValues.LabelFormat.BuildFormatStrings()
 
         If Pie.LegendLabelsPercents.LabelFormat.DecimalsAuto Then
             If MaxY > MinY Then
@@ -130,7 +130,7 @@ Partial Module LegendLayout
         Else
             Pie.LegendLabelsPercents.LabelFormat.NumDecimals = Pie.LegendLabelsPercents.LabelFormat.NumCustomDecimals
         End If
-        Pie.LegendLabelsPercents.LabelFormat.UpdateFormatString()
+        Pie.LegendLabelsPercents.LabelFormat.BuildFormatStrings()
 
 
         For XK = 1 To Length
@@ -156,9 +156,9 @@ Partial Module LegendLayout
                             SSS.FillTransparency = Pie.SliceFill.Group(J).Transparency
                     End Select
                     ' With slice fill switched off, the legend symbol takes
-                    ' ReportSettings.B.Fill(1) instead of the slice fill.
+                    ' Tolerances.ButtonLayoutCounts.Row1(1) instead of the slice fill.
                     If Pie.PD.ShowSliceFill = 0 Then
-                        SSS.Fill = ReportSettings.B.Fill(1)
+                        SSS.Fill = Tolerances.ButtonLayoutCounts.Row1(1)
                     End If
 
                     Select Case Pie.SliceBorder.Line.Group(J).FillType

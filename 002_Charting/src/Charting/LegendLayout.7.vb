@@ -380,7 +380,7 @@ Partial Module LegendLayout
                     If k <= numActiveLines Then
                         lineFormat = LineRenderer.GetLineFormat(activeLines(k).Line)
                     Else
-                        lineFormat = LineRenderer.GetLineFormat(extraLines(k - numActiveLines).Line)
+                        lineFormat = CType(extraLines(k - numActiveLines).Line.Clone, ChartStructures.LineStructure)
                     End If
                     labelText = legend.VLab(k).TxT.Text
                     Call DrawLegendEntry(2, position, k, counter, labelText, True, True, legend, lineFormat, gr)
@@ -539,7 +539,7 @@ Partial Module LegendLayout
                                     groupFormat = LineRenderer.GetLineFormat(group, lines(k).Line, symbolGroups)
                                     ' Unlike line labels, each group entry here also carries the
                                     ' group's symbol.
-                                    groupSymbol = LineRenderer.GetGroupSymbol(group, symbolGroups)
+                                    groupSymbol = LineRenderer.GetCurrentSymbol(group, symbolGroups)
                                     If legend.GLab(group).CustomLabel = 0 Then
                                         groupText = symbolGroups.Group(group).Text
                                     Else

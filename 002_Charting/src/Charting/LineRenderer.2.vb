@@ -644,5 +644,24 @@ Partial Module LineRenderer
 	Friend Sub DrawLegendFrame(ByVal Transparency As Integer, ByVal Frame As LineGroupsStructure, ByVal left As Integer, ByVal right As Integer, ByVal top As Integer, ByVal bottom As Integer, ByRef g As System.Drawing.Graphics)
 		DrawLegendFrame(Frame, left, right, top, bottom, g)
 	End Sub
+
+	''' <summary>
+	''' Sets a number format's decimals for values from low to high: enough to tell apart tenths of the range
+	''' (a range of 0.5 gives 2 decimals, a range of 20 gives none).
+	''' </summary>
+	Friend Sub SetAutoDecimals(ByVal low As Double, ByVal high As Double, ByRef format As NumberFormatStructure)
+		Dim span As Double = Math.Abs(high - low) / 10
+		If span <= 0 Then
+			format.NumDecimals = 0
+		Else
+			format.NumDecimals = Math.Max(0, CInt(-Math.Floor(Math.Log10(span))))
+		End If
+	End Sub
+
+	''' <summary>The line format of group groupIndex, its fill following the symbols (see the overload without a group).</summary>
+	Friend Function GetLineFormat(ByVal groupIndex As Integer, ByVal lineGroups As LineGroupsStructure, ByVal symbolSource As SymbolGroupsStructure) As LineStructure
+		lineGroups.Grp = groupIndex
+		Return GetLineFormat(lineGroups, symbolSource)
+	End Function
 End Module
 End Namespace
