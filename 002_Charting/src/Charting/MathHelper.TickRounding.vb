@@ -24,5 +24,10 @@ Partial Module MathHelper
         End If
         Return Math.Round(x, Math.Min(15, decimals))
     End Function
+
+    ''' <summary>The base-10 logarithm of a positive x, rounded to the given number of decimals (at most 15).</summary>
+    Public Function Log10Precise(ByVal x As Double, ByVal decimals As Double) As Double
+        Return Math.Round(Math.Log10(x), CInt(Math.Max(0, Math.Min(15, decimals))))
+    End Function
 End Module
 End Namespace
