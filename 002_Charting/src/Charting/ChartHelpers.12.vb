@@ -25,16 +25,16 @@ Partial Module ChartHelpers
 
                 With ScatterPlotFrm1
                     'get parameters with user interaction
-                    .ScatterIn.SPL = DirectCast(settings.Clone, ChartStructures.SpInParmsType)
-                    .ScatterIn.SPL.GraphicsInitType = 2
-                    .ScatterIn.InString = inputText
+                    .Frm.SPL = DirectCast(settings.Clone, ChartStructures.SpInParmsType)
+                    .Frm.SPL.GraphicsInitType = 2
+                    .Frm.InString = inputText
                     ' Array Clone is shallow: the dialog gets a new array holding the same
                     ' elements.
-                    .ScatterIn.XYData = plotData.Clone
+                    .Frm.XYData = plotData.Clone
                     Dim result As DialogResult = _
                      ScatterPlotFrm1.ShowDialog
                     If ScatterPlotFrm1.Cancelled = False Then
-                        inputText = .ScatterIn.InString
+                        inputText = .Frm.InString
                     End If
                     ScatterPlotFrm1.Dispose()
                 End With
@@ -65,14 +65,14 @@ Partial Module ChartHelpers
 
                 With ScatterPlotErrorFrm
                     'get parameters with user interaction
-                    .ScatterIn.SPL = DirectCast(settings.Clone, ChartStructures.SpInParmsType)
-                    .ScatterIn.SPL.GraphicsInitType = 2
-                    .ScatterIn.InString = inputText
-                    .ScatterIn.XYData = plotData.Clone
+                    .Frm.SPL = DirectCast(settings.Clone, ChartStructures.SpInParmsType)
+                    .Frm.SPL.GraphicsInitType = 2
+                    .Frm.InString = inputText
+                    .Frm.XYData = plotData.Clone
                     Dim result As DialogResult = _
                      ScatterPlotErrorFrm.ShowDialog
                     If ScatterPlotErrorFrm.Cancelled = False Then
-                        inputText = .ScatterIn.InString
+                        inputText = .Frm.InString
                     End If
                     ScatterPlotErrorFrm.Dispose()
                 End With
