@@ -574,7 +574,7 @@ Partial Module ChartHelpers
             Case -1
                 ' changed v from button control to splitbutton control
                 Dim V1 As RENLEVO1.SplitButton = CType(V, RENLEVO1.SplitButton)
-                InitializeSplitButton(V1)
+                PopulateButtonPalette(V1)
                 V = V1
             ' For 0 or values beyond 70, RetColor keeps the caller's value and the swatch shows
             ' it.
@@ -644,7 +644,7 @@ Partial Module ChartHelpers
             Case -1
                 ' changed v from button control to splitbutton control
                 Dim V1 As RENLEVO1.SplitButton = CType(V, RENLEVO1.SplitButton)
-                InitializeSplitButton(V1)
+                PopulateButtonPalette(V1)
                 V = V1
             Case Is = 0
             Case 1 To 30
