@@ -663,5 +663,30 @@ Partial Module LineRenderer
 		lineGroups.Grp = groupIndex
 		Return GetLineFormat(lineGroups, symbolSource)
 	End Function
+
+	''' <summary>
+	''' Draws points(firstIndex) to points(lastIndex) in the current group's format of LineData, clipped to the
+	''' plot area, as a smooth curve (LineFormatSymbol 0) or as straight segments (1); other values draw nothing.
+	''' </summary>
+	Friend Sub LineGroupSegments(ByVal firstIndex As Integer, ByVal LineFormatSymbol As Integer, ByVal LineData As LineGroupsStructure, ByVal lastIndex As Integer, ByVal points() As System.Drawing.Point, ByVal Bounds As XYMinMaxType, ByVal MetaType As MetaType, ByRef g As System.Drawing.Graphics)
+		If lastIndex - firstIndex < 1 Then Exit Sub
+		Dim path(lastIndex - firstIndex) As System.Drawing.Point
+		Array.Copy(points, firstIndex, path, 0, lastIndex - firstIndex + 1)
+		Dim pieces As ContourSet
+		ClipPolygonToAxes(lastIndex - firstIndex, path, MetaType, pieces)
+		Dim linePen As System.Drawing.Pen = PolylinePen(GetLineFormat(LineData), Bounds)
+		g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+		For piece As Integer = 1 To pieces.ContourCount
+			If pieces.Contours(piece).PointCount > 1 Then
+				Select Case LineFormatSymbol
+					Case 0
+						g.DrawCurve(linePen, pieces.Contours(piece).PointsF)
+					Case 1
+						g.DrawLines(linePen, pieces.Contours(piece).PointsF)
+				End Select
+			End If
+		Next piece
+		linePen.Dispose()
+	End Sub
 End Module
 End Namespace
