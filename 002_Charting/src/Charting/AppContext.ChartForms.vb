@@ -10,6 +10,7 @@ Partial Module AppContext
         Private _borderBoxFrm As BRAVATRO.BorderBoxFrm
         Private _shapeFrm As BRAVATRO.ShapeFrm
         Private _symbolFrm As BRAVATRO.SymbolFrm
+        Private _valuesFrm As BRAVATRO.ValuesFrm
 
         ''' <summary>The BorderDotFrm dialog; a new one is made when none is open.</summary>
         Public ReadOnly Property BorderDotFrm As BRAVATRO.BorderDotFrm
@@ -80,6 +81,14 @@ Partial Module AppContext
             Get
                 If _symbolFrm Is Nothing OrElse _symbolFrm.IsDisposed Then _symbolFrm = New BRAVATRO.SymbolFrm
                 Return _symbolFrm
+            End Get
+        End Property
+
+        ''' <summary>The ValuesFrm dialog; a new one is made when none is open.</summary>
+        Public ReadOnly Property ValuesFrm As BRAVATRO.ValuesFrm
+            Get
+                If _valuesFrm Is Nothing OrElse _valuesFrm.IsDisposed Then _valuesFrm = New BRAVATRO.ValuesFrm
+                Return _valuesFrm
             End Get
         End Property
 

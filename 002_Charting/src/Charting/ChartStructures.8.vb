@@ -265,6 +265,11 @@ Partial Module ChartStructures
 			Position(2) = 1.0
 		End Sub
 
+		''' <summary>A gradient of one color: both stops d.</summary>
+		Friend Sub Initialize(ByVal d As System.Drawing.Color)
+			Initialize(d, d)
+		End Sub
+
 		Friend Sub Initialize(ByVal d As System.Drawing.Color, ByVal e As System.Drawing.Color, ByVal g As System.Drawing.Color, ByVal i As System.Drawing.Color)
 			Version = 0
 			N = 4
