@@ -65,5 +65,40 @@ Partial Module AxisRangeCalculator
         image = picture
     End Sub
 
+
+    ''' <summary>
+    ''' Sets the data range (minimum to maximum, taken to the axis scale) of an axis and of its twin on the
+    ''' opposite side, and the nice range around it that ComputeAxisScale turns into the axis ends: on a log axis
+    ''' the whole exponents around the data, else the outer ticks that ChartHelpers.DoMeta chooses (data 3 to 47
+    ''' gives 0 to 50).
+    ''' </summary>
+    Public Sub SetAxisRange(ByRef axis As ChartStructures.AxisParmsType, ByRef twin As ChartStructures.AxisParmsType, ByVal minimum As Double, ByVal maximum As Double)
+        Dim low As Double = TransformValue(minimum, axis.Scale, axis.LogBaseId)
+        Dim high As Double = TransformValue(maximum, axis.Scale, axis.LogBaseId)
+        If low = -1.7E+308 Then low = If(high <> -1.7E+308, high - 1, 0)
+        If high = -1.7E+308 Then high = low + 1
+        Dim niceLow As Double
+        Dim niceHigh As Double
+        If axis.Scale = LogScale Then
+            niceLow = Math.Floor(low)
+            niceHigh = Math.Ceiling(high)
+            If niceHigh <= niceLow Then niceHigh = niceLow + 1
+        Else
+            Dim ticks As ChartStructures.MetaRefNumbersType
+            ticks.InMin = low
+            ticks.InMax = high
+            ChartHelpers.DoMeta(ticks)
+            niceLow = ticks.OutMin
+            niceHigh = ticks.OutMax
+        End If
+        axis.Ref.DataMin = low
+        axis.Ref.DataMax = high
+        axis.Ref.DataMinNice = niceLow
+        axis.Ref.DataMaxNice = niceHigh
+        twin.Ref.DataMin = low
+        twin.Ref.DataMax = high
+        twin.Ref.DataMinNice = niceLow
+        twin.Ref.DataMaxNice = niceHigh
+    End Sub
 End Module
 End Namespace

@@ -1263,9 +1263,9 @@ Namespace Charting
             D.PD.LogScale(D.PD.iY) = D.Axis(0).Scale
 
 
-            AxisRangeCalculator.SetMinAndMax(D.Axis(3), D.Axis(2), ScaleMin, ScaleMax)
-            AxisRangeCalculator.SetMinAndMax(D.Axis(0), D.Axis(1), boxMinY, boxMaxY)
-            AxisRangeCalculator.SetMinAndMax(D.Axis(4), D.Axis(4), MinDVal, MaxDVal)
+            AxisRangeCalculator.SetAxisRange(D.Axis(3), D.Axis(2), ScaleMin, ScaleMax)
+            AxisRangeCalculator.SetAxisRange(D.Axis(0), D.Axis(1), boxMinY, boxMaxY)
+            AxisRangeCalculator.SetAxisRange(D.Axis(4), D.Axis(4), MinDVal, MaxDVal)
             ChartHelpers.BuildLabelText(D.Axis(3).Label, E.SPL)
             ChartHelpers.BuildLabelText(D.Axis(2).Label, E.SPL)
             ChartHelpers.BuildLabelText(D.Axis(0).Label, E.SPL)
@@ -1513,7 +1513,7 @@ Namespace Charting
                 .DataMin = boxMinY
             End With
 
-            AxisRangeCalculator.SetMinAndMax(TempAxis, TempAxis, boxMinY, boxMaxY)
+            AxisRangeCalculator.SetAxisRange(TempAxis, TempAxis, boxMinY, boxMaxY)
 
             ChartHelpers.ComputeAxisScale(TempAxis)
 

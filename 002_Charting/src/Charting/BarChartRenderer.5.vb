@@ -560,7 +560,7 @@ Namespace Charting
             RefAxis.Ref.DataMax = MaxLinearValue
             RefAxis.Ref.DataMin = MinLinearValue
 
-            AxisRangeCalculator.GetRationalAxis(RefAxis, RefAxis, MinLinearValue, MaxLinearValue)
+            AxisRangeCalculator.SetAxisRange(RefAxis, RefAxis, MinLinearValue, MaxLinearValue)
 
             ChartHelpers.ComputeAxisScale(RefAxis)
 

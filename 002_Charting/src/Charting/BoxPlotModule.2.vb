@@ -398,10 +398,10 @@ Namespace Charting
                     e.PD.LogScale(yIndex) = e.Axis(e.Meta.LoNum).Scale
 
                     'Set Groups
-                    AxisRangeCalculator.SetGroupMinMax(e.Axis(e.Meta.HiGrp), e.Axis(e.Meta.LoGrp), grpMin, grpMax)
+                    AxisRangeCalculator.SetAxisRange(e.Axis(e.Meta.HiGrp), e.Axis(e.Meta.LoGrp), grpMin, grpMax)
 
                     'Set Data
-                    AxisRangeCalculator.SetGroupMinMax(e.Axis(e.Meta.LoNum), e.Axis(e.Meta.HiNum), numMin, numMax)
+                    AxisRangeCalculator.SetAxisRange(e.Axis(e.Meta.LoNum), e.Axis(e.Meta.HiNum), numMin, numMax)
 
                     ' The hull groups are set from the numeric axes after their range has been
                     ' fixed above.

@@ -405,7 +405,7 @@ Partial Module BoxPlotModule
         Ax = A.Clone
         Ax.Ref.DataMax = Max
         Ax.Ref.DataMin = Min
-        AxisRangeCalculator.SetAxisDataMinMax(Ax, Ax, Min, Max)
+        AxisRangeCalculator.SetAxisRange(Ax, Ax, Min, Max)
         ChartHelpers.ComputeAxisScale(Ax)
         With Ax.Ref
             WrkD = .Minimum

@@ -210,10 +210,10 @@ Friend Sub RenderContour( _
       e.PlotData.LogScale(e.PlotData.iY) = e.Axis(0).Scale
 
       ' Set up the breaks IF AUTO
-      AxisRangeCalculator.SetAxisScale(e.Axis(2), e.Axis(3), datamin, datamax)
-      AxisRangeCalculator.SetAxisScale(e.Axis(0), e.Axis(1), lowery, uppery)
+      AxisRangeCalculator.SetAxisRange(e.Axis(2), e.Axis(3), datamin, datamax)
+      AxisRangeCalculator.SetAxisRange(e.Axis(0), e.Axis(1), lowery, uppery)
       ' The Z axis has no partner, so it is passed as both axes of the pair.
-      AxisRangeCalculator.SetAxisScale(e.ZAxis, e.ZAxis, lowerz, upperz)
+      AxisRangeCalculator.SetAxisRange(e.ZAxis, e.ZAxis, lowerz, upperz)
 
 
       ' Format the labels

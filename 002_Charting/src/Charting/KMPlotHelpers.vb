@@ -303,8 +303,8 @@ Partial Friend Module KMPlotHelpers
                 L.PD.LogScale(L.PD.YIndex) = L.Axis(0).Scale
                 ' Axis limits are set from the combined extents before the labels and scales are
                 ' built.
-                AxisRangeCalculator.SetGraphMinMax(L.Axis(2), L.Axis(3), dMin, dMax)
-                AxisRangeCalculator.SetGraphMinMax(L.Axis(0), L.Axis(1), zMin, zMax)
+                AxisRangeCalculator.SetAxisRange(L.Axis(2), L.Axis(3), dMin, dMax)
+                AxisRangeCalculator.SetAxisRange(L.Axis(0), L.Axis(1), zMin, zMax)
 
                 ChartHelpers.BuildLabelText(L.Axis(2).Label, p.SpInParms)
                 ChartHelpers.BuildLabelText(L.Axis(3).Label, p.SpInParms)

@@ -381,8 +381,8 @@ Friend Module ParetoChartRenderer
 
                 chart.PD.LogScale(xIndex) = chart.Axis(chart.Meta.HiGrp).Scale
                 chart.PD.LogScale(yIndex) = chart.Axis(chart.Meta.LoNum).Scale
-                AxisRangeCalculator.SetDataRange(chart.Axis(chart.Meta.HiGrp), chart.Axis(chart.Meta.LoGrp), grpMin, grpMax)
-                AxisRangeCalculator.SetDataRange(chart.Axis(chart.Meta.LoNum), chart.Axis(chart.Meta.HiNum), numMin, numMax)
+                AxisRangeCalculator.SetAxisRange(chart.Axis(chart.Meta.HiGrp), chart.Axis(chart.Meta.LoGrp), grpMin, grpMax)
+                AxisRangeCalculator.SetAxisRange(chart.Axis(chart.Meta.LoNum), chart.Axis(chart.Meta.HiNum), numMin, numMax)
 
                 ' Every label built here is cleared at the end of the method; keep the two lists
                 ' matched.
@@ -1125,7 +1125,7 @@ Friend Module ParetoChartRenderer
         work = CType(axis.Clone, ChartStructures.AxisParmsType)
         work.Ref.DataMax = maxValue
         work.Ref.DataMin = minValue
-        AxisRangeCalculator.SetDataRange(work, work, minValue, maxValue)
+        AxisRangeCalculator.SetAxisRange(work, work, minValue, maxValue)
         ChartHelpers.ComputeAxisScale(work)
         axisMax = work.Ref.Maximum
         niceMax = work.Ref.DataMaxNice
