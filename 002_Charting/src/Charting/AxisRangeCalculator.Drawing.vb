@@ -100,5 +100,16 @@ Partial Module AxisRangeCalculator
         twin.Ref.DataMinNice = niceLow
         twin.Ref.DataMaxNice = niceHigh
     End Sub
+
+    ''' <summary>
+    ''' Joins a horizontal axis and the vertical axis it crosses: each learns the other's scale and log base, in
+    ''' which its crossing point is given (ScaleOpposite, LogBaseIdOpposite).
+    ''' </summary>
+    Public Sub LinkAxes(ByRef horizontal As ChartStructures.AxisParmsType, ByRef vertical As ChartStructures.AxisParmsType)
+        horizontal.ScaleOpposite = vertical.Scale
+        horizontal.LogBaseIdOpposite = vertical.LogBaseId
+        vertical.ScaleOpposite = horizontal.Scale
+        vertical.LogBaseIdOpposite = horizontal.LogBaseId
+    End Sub
 End Module
 End Namespace

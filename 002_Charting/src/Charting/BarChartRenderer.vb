@@ -105,8 +105,8 @@ Partial Module BarChartRenderer
                 g.SmoothingMode = SmoothingMode.AntiAlias
                 g.TextRenderingHint = ReportSettings.TextRendering
 
-                AxisRangeCalculator.PairAxes(BarC.Axis(BarC.Meta.HiGrp), BarC.Axis(BarC.Meta.LoNum))
-                AxisRangeCalculator.PairAxes(BarC.Axis(BarC.Meta.LoGrp), BarC.Axis(BarC.Meta.HiNum))
+                AxisRangeCalculator.LinkAxes(BarC.Axis(BarC.Meta.HiGrp), BarC.Axis(BarC.Meta.LoNum))
+                AxisRangeCalculator.LinkAxes(BarC.Axis(BarC.Meta.LoGrp), BarC.Axis(BarC.Meta.HiNum))
 
 
                 ChartAxisHelpers.InitAxis(BarC.Meta.HiGrp, BarC.Axis(BarC.Meta.HiGrp))

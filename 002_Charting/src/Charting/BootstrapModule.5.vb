@@ -45,8 +45,8 @@ Partial Module BootstrapModule
                 LineRenderer.InitAxisLabels(e.Axis, d.SPL.Labels)
                 ' The secondary X and Y axes (2 and 3) take their settings from axes 0 and 1
                 ' before any axis is initialized, so InitAxis works on the copied settings.
-                AxisRangeCalculator.CopyAxisSettings(e.Axis(2), e.Axis(0))
-                AxisRangeCalculator.CopyAxisSettings(e.Axis(3), e.Axis(1))
+                AxisRangeCalculator.LinkAxes(e.Axis(2), e.Axis(0))
+                AxisRangeCalculator.LinkAxes(e.Axis(3), e.Axis(1))
                 '----------------------------
                 ChartAxisHelpers.InitAxis(2, e.Axis(2))
                 ChartAxisHelpers.InitAxis(3, e.Axis(3))

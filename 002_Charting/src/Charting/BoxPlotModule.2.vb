@@ -153,8 +153,8 @@ Namespace Charting
 
                     '*****************************************************************************
 
-                    AxisRangeCalculator.SetGroupBounds(e.Axis(e.Meta.HiGrp), e.Axis(e.Meta.LoNum))
-                    AxisRangeCalculator.SetGroupBounds(e.Axis(e.Meta.LoGrp), e.Axis(e.Meta.HiNum))
+                    AxisRangeCalculator.LinkAxes(e.Axis(e.Meta.HiGrp), e.Axis(e.Meta.LoNum))
+                    AxisRangeCalculator.LinkAxes(e.Axis(e.Meta.LoGrp), e.Axis(e.Meta.HiNum))
 
                     ChartAxisHelpers.InitAxis(e.Meta.HiGrp, e.Axis(e.Meta.HiGrp))
                     ChartAxisHelpers.InitAxis(e.Meta.LoGrp, e.Axis(e.Meta.LoGrp))

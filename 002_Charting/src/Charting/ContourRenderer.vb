@@ -86,8 +86,8 @@ Friend Sub RenderContour( _
       gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
       gr.TextRenderingHint = CType(ReportSettings.CONST_TEXT_RENDERING_HINT, System.Drawing.Text.TextRenderingHint)
 
-      AxisRangeCalculator.SetOverallScale(e.Axis(2), e.Axis(0))
-      AxisRangeCalculator.SetOverallScale(e.Axis(3), e.Axis(1))
+      AxisRangeCalculator.LinkAxes(e.Axis(2), e.Axis(0))
+      AxisRangeCalculator.LinkAxes(e.Axis(3), e.Axis(1))
 
       ' Initialize the axes
       ChartAxisHelpers.InitAxis(2, e.Axis(2))

@@ -50,8 +50,8 @@ Partial Friend Module KMPlotHelpers
                 L.Axis(3).DisplayIndexes = L.XDisplayIndexes
 
                 'determine graph scale size
-                AxisRangeCalculator.GraphScaleSize(L.Axis(2), L.Axis(0))
-                AxisRangeCalculator.GraphScaleSize(L.Axis(3), L.Axis(1))
+                AxisRangeCalculator.LinkAxes(L.Axis(2), L.Axis(0))
+                AxisRangeCalculator.LinkAxes(L.Axis(3), L.Axis(1))
 
                 'get pretty axes
                 ChartAxisHelpers.InitAxis(2, L.Axis(2))

@@ -120,8 +120,8 @@ Friend Module ParetoChartRenderer
                 canvas.SmoothingMode = SmoothingMode.AntiAlias
                 canvas.TextRenderingHint = CType(ReportSettings.TextRenderingMode, TextRenderingHint)
 
-                AxisRangeCalculator.PairAxes(chart.Axis(chart.Meta.HiGrp), chart.Axis(chart.Meta.LoNum))
-                AxisRangeCalculator.PairAxes(chart.Axis(chart.Meta.LoGrp), chart.Axis(chart.Meta.HiNum))
+                AxisRangeCalculator.LinkAxes(chart.Axis(chart.Meta.HiGrp), chart.Axis(chart.Meta.LoNum))
+                AxisRangeCalculator.LinkAxes(chart.Axis(chart.Meta.LoGrp), chart.Axis(chart.Meta.HiNum))
                 ChartAxisHelpers.InitAxis(chart.Meta.HiGrp, chart.Axis(chart.Meta.HiGrp))
                 ChartAxisHelpers.InitAxis(chart.Meta.LoGrp, chart.Axis(chart.Meta.LoGrp))
                 ChartAxisHelpers.InitAxis(chart.Meta.LoNum, chart.Axis(chart.Meta.LoNum))

@@ -78,8 +78,8 @@ Partial Module RosePlotRenderer
             Using canvas As Graphics = Graphics.FromImage(metafile)
                 canvas.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
                 canvas.TextRenderingHint = ReportSettings.TextRenderingHintValue
-                AxisRangeCalculator.CopyAxisSettings(plot.Axis(2), plot.Axis(0))
-                AxisRangeCalculator.CopyAxisSettings(plot.Axis(3), plot.Axis(1))
+                AxisRangeCalculator.LinkAxes(plot.Axis(2), plot.Axis(0))
+                AxisRangeCalculator.LinkAxes(plot.Axis(3), plot.Axis(1))
                 ChartAxisHelpers.InitAxis(2, plot.Axis(2))
                 ChartAxisHelpers.InitAxis(3, plot.Axis(3))
                 ChartAxisHelpers.InitAxis(0, plot.Axis(0))
