@@ -15,7 +15,7 @@ Partial Module LegendLayout
 			Select Case plot.Legend.EntryOrder(i)
 				Case 0
 					'plot the symbols
-					DrawLegendSymbols(plotId, plot.PD.NumGroups, plot.Symbols, plot.Legend, gr)
+					DrawGroupSymbolEntries(plotId, plot.PD.NumGroups, plot.Symbols, plot.Legend, gr)
 				Case 1
 					'plot the connecting lines
 					Dim lines(17) As ChartStructures.LineType
@@ -100,7 +100,7 @@ Partial Module LegendLayout
 			Select Case plot.Legend.EntryOrder(i)
 				Case 0
 					'plot the symbols
-					DrawLegendSymbols(plotId, plot.PD.NumGroups, plot.Symbols, plot.Legend, gr)
+					DrawGroupSymbolEntries(plotId, plot.PD.NumGroups, plot.Symbols, plot.Legend, gr)
 				Case 1
 					'plot the connecting lines
 					Dim lines(19) As ChartStructures.LineType
