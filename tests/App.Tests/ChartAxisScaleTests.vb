@@ -27,4 +27,17 @@ Public Class ChartAxisScaleTests
         Assert.Equal(3, count)
         Assert.Equal({10.0, 30.0, 50.0}, {values(1), values(2), values(3)})
     End Sub
+
+    <Fact>
+    Public Sub AxisRangeMapsOntoItsPixelsAndAxisLinesCrossAtTheirValue()
+        ' A value axis 0..50 drawn from pixel 400 (bottom) up to pixel 100: 25 lies at 250.
+        Dim intercept, slope As Double
+        AxisGeometry.ComputeSlopeIntercept(0, 50, 400, 100, intercept, slope)
+        Assert.Equal(250.0, AxisGeometry.ToPixel(25, 25, intercept, slope), 8)
+        ' A vertical axis set to cross this one at 10 stands at pixel 340; with nothing typed it stays at its
+        ' own side, and a value past the other side is kept at that side.
+        Assert.Equal(340, AxisGeometry.AxisLineLoc("10", 1, 8, 400, 100, intercept, slope))
+        Assert.Equal(400, AxisGeometry.AxisLineLoc("", 1, 8, 400, 100, intercept, slope))
+        Assert.Equal(100, AxisGeometry.AxisLineLoc("80", 1, 8, 400, 100, intercept, slope))
+    End Sub
 End Class

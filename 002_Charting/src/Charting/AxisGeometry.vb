@@ -49,5 +49,34 @@ Partial Module AxisGeometry
             remaining -= rowsThisColumn(column)
         Next
     End Sub
+
+    ''' <summary>
+    ''' The pixel mapping of an axis whose range minimum..maximum (in axis-scale units) runs from pixel
+    ''' pixelAtMinimum to pixelAtMaximum: pixel = value * slope + intercept. An empty range puts every value
+    ''' midway between the two pixels.
+    ''' </summary>
+    Public Sub ComputeSlopeIntercept(ByVal minimum As Double, ByVal maximum As Double, ByVal pixelAtMinimum As Double, ByVal pixelAtMaximum As Double, ByRef intercept As Double, ByRef slope As Double)
+        If maximum = minimum Then
+            slope = 0
+            intercept = (pixelAtMinimum + pixelAtMaximum) / 2
+        Else
+            slope = (pixelAtMaximum - pixelAtMinimum) / (maximum - minimum)
+            intercept = pixelAtMinimum - slope * minimum
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Where an axis line is drawn: at its own side (ownLine) unless the axis is set to cross the opposite axis
+    ''' at a value (crossesAxis, typed in the opposite axis's scale), which is then placed through that axis's
+    ''' intercept and slope and kept between the two sides.
+    ''' </summary>
+    Public Function AxisLineLoc(ByVal crossesAxis As String, ByVal scaleOpposite As Integer, ByVal logBaseIdOpposite As Integer, ByVal ownLine As Integer, ByVal otherLine As Integer, ByVal intercept As Double, ByVal slope As Double) As Integer
+        If crossesAxis Is Nothing OrElse Not IsNumeric(crossesAxis.Trim()) Then Return ownLine
+        Dim value As Double = AxisRangeCalculator.TransformValue(CDbl(crossesAxis.Trim()), scaleOpposite, logBaseIdOpposite)
+        If value = -1.7E+308 Then Return ownLine
+        Dim pixel As Double = ToPixel(value, value, intercept, slope)
+        pixel = Math.Max(Math.Min(ownLine, otherLine), Math.Min(Math.Max(ownLine, otherLine), pixel))
+        Return CInt(pixel)
+    End Function
 End Module
 End Namespace

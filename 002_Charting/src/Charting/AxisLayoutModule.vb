@@ -376,8 +376,8 @@ Partial Module AxisLayoutModule
                 '17.READ MIN AND MAX AXIS VARIABLES AND THEN COMPUTE THE MIN AND MAX
                 'AXIS VALUES IN PLOTTING UNITS. FILL THE PARAMETER ARRAYS WITH AXIS
                 'POSITION AND MIN AND MAX VARIABLE VALUES.
-                Call AxisGeometry.ComputeSlope(plot.Meta.Min(plot.Meta.iY), plot.Meta.Max(plot.Meta.iY), plot.Meta.AxisLoc(3), plot.Meta.AxisLoc(2), plot.Meta.Intercept(plot.Meta.iY), plot.Meta.Slope(plot.Meta.iY))
-                Call AxisGeometry.ComputeSlope(plot.Meta.Min(plot.Meta.iX), plot.Meta.Max(plot.Meta.iX), plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.Intercept(plot.Meta.iX), plot.Meta.Slope(plot.Meta.iX))
+                Call AxisGeometry.ComputeSlopeIntercept(plot.Meta.Min(plot.Meta.iY), plot.Meta.Max(plot.Meta.iY), plot.Meta.AxisLoc(3), plot.Meta.AxisLoc(2), plot.Meta.Intercept(plot.Meta.iY), plot.Meta.Slope(plot.Meta.iY))
+                Call AxisGeometry.ComputeSlopeIntercept(plot.Meta.Min(plot.Meta.iX), plot.Meta.Max(plot.Meta.iX), plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.Intercept(plot.Meta.iX), plot.Meta.Slope(plot.Meta.iX))
                 ' Paired axes share one intercept and slope, so drawing through either axis of a
                 ' pair maps values identically.
                 plot.Axis(3).Intercept = plot.Meta.Intercept(plot.Meta.iX)

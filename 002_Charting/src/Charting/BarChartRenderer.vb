@@ -423,9 +423,9 @@ Partial Module BarChartRenderer
                 ' map to positions between the two numeric axes. The assignments below give each
                 ' axis the mapping for the direction it measures, so Meta.Min/Max and the layout
                 ' from LayoutBarChart must already be set.
-                AxisGeometry.CalcSlopeIntercept(BarC.Meta.Min(iYaxis), BarC.Meta.Max(iYaxis), MathHelper.ToDouble(BarC.Meta.AxisLoc(BarC.Meta.LoGrp), 0.0), MathHelper.ToDouble(BarC.Meta.AxisLoc(BarC.Meta.HiGrp), 0.0), BarC.Meta.Intercept(iYaxis), BarC.Meta.Slope(iYaxis))
+                AxisGeometry.ComputeSlopeIntercept(BarC.Meta.Min(iYaxis), BarC.Meta.Max(iYaxis), MathHelper.ToDouble(BarC.Meta.AxisLoc(BarC.Meta.LoGrp), 0.0), MathHelper.ToDouble(BarC.Meta.AxisLoc(BarC.Meta.HiGrp), 0.0), BarC.Meta.Intercept(iYaxis), BarC.Meta.Slope(iYaxis))
 
-                AxisGeometry.CalcSlopeIntercept(BarC.Meta.Min(iXaxis), BarC.Meta.Max(iXaxis), MathHelper.ToDouble(BarC.Meta.AxisLoc(BarC.Meta.LoNum), 0.0), MathHelper.ToDouble(BarC.Meta.AxisLoc(BarC.Meta.HiNum), 0.0), BarC.Meta.Intercept(iXaxis), BarC.Meta.Slope(iXaxis))
+                AxisGeometry.ComputeSlopeIntercept(BarC.Meta.Min(iXaxis), BarC.Meta.Max(iXaxis), MathHelper.ToDouble(BarC.Meta.AxisLoc(BarC.Meta.LoNum), 0.0), MathHelper.ToDouble(BarC.Meta.AxisLoc(BarC.Meta.HiNum), 0.0), BarC.Meta.Intercept(iXaxis), BarC.Meta.Slope(iXaxis))
                 BarC.Axis(BarC.Meta.LoGrp).Intercept = BarC.Meta.Intercept(iXaxis) : BarC.Axis(BarC.Meta.LoGrp).Slope = BarC.Meta.Slope(iXaxis)
                 BarC.Axis(BarC.Meta.HiGrp).Intercept = BarC.Meta.Intercept(iXaxis) : BarC.Axis(BarC.Meta.HiGrp).Slope = BarC.Meta.Slope(iXaxis)
                 BarC.Axis(BarC.Meta.LoNum).Intercept = BarC.Meta.Intercept(iYaxis) : BarC.Axis(BarC.Meta.LoNum).Slope = BarC.Meta.Slope(iYaxis)

@@ -438,10 +438,10 @@ Partial Module BoxPlotModule
 		d.Legend.Left = d.Legend.Left + d.Legend.ShiftH
 
 		'Compute Axis Exact locations
-		d.Meta.AxisExactLoc(iX) = AxisGeometry.AxisExactLoc(d.Axis(iAxisLeft).CrossesAxis, d.Axis(iAxisLeft).ScaleOpposite, d.Axis(iAxisLeft).LogBaseIdOpposite, d.Meta.AxisLineLoc(iX), d.Meta.AxisLineLoc(iX1), d.Meta.Intercept(d.Meta.iX), d.Meta.Slope(d.Meta.iX))
-		d.Meta.AxisExactLoc(iX1) = AxisGeometry.AxisExactLoc(d.Axis(iAxisRight).CrossesAxis, d.Axis(iAxisRight).ScaleOpposite, d.Axis(iAxisRight).LogBaseIdOpposite, d.Meta.AxisLineLoc(iX1), d.Meta.AxisLineLoc(iX), d.Meta.Intercept(d.Meta.iX), d.Meta.Slope(d.Meta.iX))
-		d.Meta.AxisExactLoc(iY) = AxisGeometry.AxisExactLoc(d.Axis(iAxisTop).CrossesAxis, d.Axis(iAxisTop).ScaleOpposite, d.Axis(iAxisTop).LogBaseIdOpposite, d.Meta.AxisLineLoc(iY), d.Meta.AxisLineLoc(iY1), d.Meta.Intercept(d.Meta.iY), d.Meta.Slope(d.Meta.iY))
-		d.Meta.AxisExactLoc(iY1) = AxisGeometry.AxisExactLoc(d.Axis(iAxisBottom).CrossesAxis, d.Axis(iAxisBottom).ScaleOpposite, d.Axis(iAxisBottom).LogBaseIdOpposite, d.Meta.AxisLineLoc(iY1), d.Meta.AxisLineLoc(iY), d.Meta.Intercept(d.Meta.iY), d.Meta.Slope(d.Meta.iY))
+		d.Meta.AxisExactLoc(iX) = AxisGeometry.AxisLineLoc(d.Axis(iAxisLeft).CrossesAxis, d.Axis(iAxisLeft).ScaleOpposite, d.Axis(iAxisLeft).LogBaseIdOpposite, d.Meta.AxisLineLoc(iX), d.Meta.AxisLineLoc(iX1), d.Meta.Intercept(d.Meta.iX), d.Meta.Slope(d.Meta.iX))
+		d.Meta.AxisExactLoc(iX1) = AxisGeometry.AxisLineLoc(d.Axis(iAxisRight).CrossesAxis, d.Axis(iAxisRight).ScaleOpposite, d.Axis(iAxisRight).LogBaseIdOpposite, d.Meta.AxisLineLoc(iX1), d.Meta.AxisLineLoc(iX), d.Meta.Intercept(d.Meta.iX), d.Meta.Slope(d.Meta.iX))
+		d.Meta.AxisExactLoc(iY) = AxisGeometry.AxisLineLoc(d.Axis(iAxisTop).CrossesAxis, d.Axis(iAxisTop).ScaleOpposite, d.Axis(iAxisTop).LogBaseIdOpposite, d.Meta.AxisLineLoc(iY), d.Meta.AxisLineLoc(iY1), d.Meta.Intercept(d.Meta.iY), d.Meta.Slope(d.Meta.iY))
+		d.Meta.AxisExactLoc(iY1) = AxisGeometry.AxisLineLoc(d.Axis(iAxisBottom).CrossesAxis, d.Axis(iAxisBottom).ScaleOpposite, d.Axis(iAxisBottom).LogBaseIdOpposite, d.Meta.AxisLineLoc(iY1), d.Meta.AxisLineLoc(iY), d.Meta.Intercept(d.Meta.iY), d.Meta.Slope(d.Meta.iY))
 	End Sub
 
 	''' <summary>

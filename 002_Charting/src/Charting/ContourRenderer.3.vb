@@ -927,7 +927,7 @@ Partial Module ContourRenderer
     'Save the exact axis locations
     'Based on the crossing line coordinate
     ContourPlot.Meta.AxisExactLoc(0) = _
-    AxisGeometry.CalcExactAxisLoc(ContourPlot.Axis(0).CrossesAxis, _
+    AxisGeometry.AxisLineLoc(ContourPlot.Axis(0).CrossesAxis, _
          ContourPlot.Axis(0).ScaleOpposite, _
          ContourPlot.Axis(0).LogBaseIdOpposite, _
          ContourPlot.Meta.AxisLineLoc(0), _
@@ -939,7 +939,7 @@ Partial Module ContourRenderer
     ' transform, since its position is a horizontal coordinate. Meta.Intercept and Meta.Slope are
     ' read as they stand, and this method does not update them.
     ContourPlot.Meta.AxisExactLoc(1) = _
-    AxisGeometry.CalcExactAxisLoc(ContourPlot.Axis(1).CrossesAxis, _
+    AxisGeometry.AxisLineLoc(ContourPlot.Axis(1).CrossesAxis, _
          ContourPlot.Axis(1).ScaleOpposite, _
          ContourPlot.Axis(1).LogBaseIdOpposite, _
          ContourPlot.Meta.AxisLineLoc(1), _
@@ -949,7 +949,7 @@ Partial Module ContourRenderer
 
     ' Horizontal axes use the iY transform, since their position is a vertical coordinate.
     ContourPlot.Meta.AxisExactLoc(2) = _
-    AxisGeometry.CalcExactAxisLoc(ContourPlot.Axis(2).CrossesAxis, _
+    AxisGeometry.AxisLineLoc(ContourPlot.Axis(2).CrossesAxis, _
          ContourPlot.Axis(2).ScaleOpposite, _
          ContourPlot.Axis(2).LogBaseIdOpposite, _
          ContourPlot.Meta.AxisLineLoc(2), _
@@ -958,7 +958,7 @@ Partial Module ContourRenderer
          ContourPlot.Meta.Slope(ContourPlot.Meta.iY))
 
     ContourPlot.Meta.AxisExactLoc(3) = _
-    AxisGeometry.CalcExactAxisLoc(ContourPlot.Axis(3).CrossesAxis, _
+    AxisGeometry.AxisLineLoc(ContourPlot.Axis(3).CrossesAxis, _
          ContourPlot.Axis(3).ScaleOpposite, _
          ContourPlot.Axis(3).LogBaseIdOpposite, _
          ContourPlot.Meta.AxisLineLoc(3), _

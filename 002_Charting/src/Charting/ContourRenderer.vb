@@ -400,14 +400,14 @@ Friend Sub RenderContour( _
       End If
 
       ' Determine the intercept and slope of the axis scales
-      AxisGeometry.SetInterceptSlope(e.Meta.Min(e.Meta.iY), _
+      AxisGeometry.ComputeSlopeIntercept(e.Meta.Min(e.Meta.iY), _
          e.Meta.Max(e.Meta.iY), _
          e.Meta.AxisLoc(3), _
          e.Meta.AxisLoc(2), _
          e.Meta.Intercept(e.Meta.iY), _
          e.Meta.Slope(e.Meta.iY))
 
-      AxisGeometry.SetInterceptSlope(e.Meta.Min(e.Meta.iX), _
+      AxisGeometry.ComputeSlopeIntercept(e.Meta.Min(e.Meta.iX), _
           e.Meta.Max(e.Meta.iX), _
           e.Meta.AxisLoc(0), _
           e.Meta.AxisLoc(1), _

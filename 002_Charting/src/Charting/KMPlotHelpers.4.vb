@@ -459,19 +459,19 @@ Partial Module KMPlotHelpers
         d.Legend.Top = d.Legend.Top - d.Legend.ShiftV
         d.Legend.Left = d.Legend.Left + d.Legend.ShiftH
         ' DETERMINE EXACT POSITIONS
-        d.Meta.AxisExactLoc(0) = AxisGeometry.AxisExactLocationGraphic(d.Axis(0).CrossesAxis, d.Axis(0).ScaleOpposite,
+        d.Meta.AxisExactLoc(0) = AxisGeometry.AxisLineLoc(d.Axis(0).CrossesAxis, d.Axis(0).ScaleOpposite,
                                  d.Axis(0).LogBaseIdOpposite, d.Meta.AxisLineLoc(0),
                                  d.Meta.AxisLineLoc(1), d.Meta.Intercept(d.Meta.XIndex), d.Meta.Slope(d.Meta.XIndex))
         ' Left and right axes use the XIndex mapping and top and bottom the YIndex mapping. Each
         ' call takes its own line position and the opposite one, so all four AxisLineLoc values
         ' must be set first.
-        d.Meta.AxisExactLoc(1) = AxisGeometry.AxisExactLocationGraphic(d.Axis(1).CrossesAxis, d.Axis(1).ScaleOpposite,
+        d.Meta.AxisExactLoc(1) = AxisGeometry.AxisLineLoc(d.Axis(1).CrossesAxis, d.Axis(1).ScaleOpposite,
                                  d.Axis(1).LogBaseIdOpposite, d.Meta.AxisLineLoc(1),
                                  d.Meta.AxisLineLoc(0), d.Meta.Intercept(d.Meta.XIndex), d.Meta.Slope(d.Meta.XIndex))
-        d.Meta.AxisExactLoc(2) = AxisGeometry.AxisExactLocationGraphic(d.Axis(2).CrossesAxis, d.Axis(2).ScaleOpposite,
+        d.Meta.AxisExactLoc(2) = AxisGeometry.AxisLineLoc(d.Axis(2).CrossesAxis, d.Axis(2).ScaleOpposite,
                                  d.Axis(2).LogBaseIdOpposite, d.Meta.AxisLineLoc(2),
                                  d.Meta.AxisLineLoc(3), d.Meta.Intercept(d.Meta.YIndex), d.Meta.Slope(d.Meta.YIndex))
-        d.Meta.AxisExactLoc(3) = AxisGeometry.AxisExactLocationGraphic(d.Axis(3).CrossesAxis, d.Axis(3).ScaleOpposite,
+        d.Meta.AxisExactLoc(3) = AxisGeometry.AxisLineLoc(d.Axis(3).CrossesAxis, d.Axis(3).ScaleOpposite,
                                  d.Axis(3).LogBaseIdOpposite, d.Meta.AxisLineLoc(3),
                                  d.Meta.AxisLineLoc(2), d.Meta.Intercept(d.Meta.YIndex), d.Meta.Slope(d.Meta.YIndex))
 

@@ -468,8 +468,8 @@ Partial Friend Module KMPlotHelpers
                 If L.PD.ShowInteriorFill <> 0 Then LineRenderer.FillBoxGDI(L.PD.InteriorTransparency, L.PD.InteriorFill, XL, XR, YL, YH, Gr)
                 ' This must follow LayoutPlotArea, which places AxisLoc. Y passes the axis
                 ' locations in the reverse order to X, so the Y minimum maps to AxisLoc(3).
-                AxisGeometry.GetInterceptSlope(L.Meta.Min(L.Meta.iY), L.Meta.Max(L.Meta.iY), L.Meta.AxisLoc(3), L.Meta.AxisLoc(2), L.Meta.Intercept(L.Meta.iY), L.Meta.Slope(L.Meta.iY))
-                AxisGeometry.GetInterceptSlope(L.Meta.Min(L.Meta.iX), L.Meta.Max(L.Meta.iX), L.Meta.AxisLoc(0), L.Meta.AxisLoc(1), L.Meta.Intercept(L.Meta.iX), L.Meta.Slope(L.Meta.iX))
+                AxisGeometry.ComputeSlopeIntercept(L.Meta.Min(L.Meta.iY), L.Meta.Max(L.Meta.iY), L.Meta.AxisLoc(3), L.Meta.AxisLoc(2), L.Meta.Intercept(L.Meta.iY), L.Meta.Slope(L.Meta.iY))
+                AxisGeometry.ComputeSlopeIntercept(L.Meta.Min(L.Meta.iX), L.Meta.Max(L.Meta.iX), L.Meta.AxisLoc(0), L.Meta.AxisLoc(1), L.Meta.Intercept(L.Meta.iX), L.Meta.Slope(L.Meta.iX))
                 ' Both axes of a pair share one intercept and slope, so they always map values to
                 ' the same positions.
                 L.Axis(3).Intercept = L.Meta.Intercept(L.Meta.iX)

@@ -462,10 +462,10 @@ Friend Module ParetoChartRenderer
                 ' locations.
                 Dim numLow As Double = chart.Meta.Min(yIndex)
                 Dim numHigh As Double = chart.Meta.Max(yIndex)
-                AxisGeometry.CalcInterceptSlope(numLow, numHigh, MathHelper.ToDoubleValue(chart.Meta.AxisLoc(chart.Meta.LoGrp), 0.0#), MathHelper.ToDoubleValue(chart.Meta.AxisLoc(chart.Meta.HiGrp), 0.0#), chart.Meta.Intercept(yIndex), chart.Meta.Slope(yIndex))
+                AxisGeometry.ComputeSlopeIntercept(numLow, numHigh, MathHelper.ToDoubleValue(chart.Meta.AxisLoc(chart.Meta.LoGrp), 0.0#), MathHelper.ToDoubleValue(chart.Meta.AxisLoc(chart.Meta.HiGrp), 0.0#), chart.Meta.Intercept(yIndex), chart.Meta.Slope(yIndex))
                 Dim grpLow As Double = chart.Meta.Min(xIndex)
                 Dim grpHigh As Double = chart.Meta.Max(xIndex)
-                AxisGeometry.CalcInterceptSlope(grpLow, grpHigh, MathHelper.ToDoubleValue(chart.Meta.AxisLoc(chart.Meta.LoNum), 0.0#), MathHelper.ToDoubleValue(chart.Meta.AxisLoc(chart.Meta.HiNum), 0.0#), chart.Meta.Intercept(xIndex), chart.Meta.Slope(xIndex))
+                AxisGeometry.ComputeSlopeIntercept(grpLow, grpHigh, MathHelper.ToDoubleValue(chart.Meta.AxisLoc(chart.Meta.LoNum), 0.0#), MathHelper.ToDoubleValue(chart.Meta.AxisLoc(chart.Meta.HiNum), 0.0#), chart.Meta.Intercept(xIndex), chart.Meta.Slope(xIndex))
                 chart.Axis(chart.Meta.LoGrp).Intercept = chart.Meta.Intercept(xIndex)
                 chart.Axis(chart.Meta.LoGrp).Slope = chart.Meta.Slope(xIndex)
                 chart.Axis(chart.Meta.HiGrp).Intercept = chart.Meta.Intercept(xIndex)
