@@ -30,11 +30,11 @@ Namespace Charting
                     ' Each location goes through its axis scale and log base before it is mapped
                     ' to a position with that axis's intercept and slope.
                     xValue = AxisRangeCalculator.TransformValue(CDbl(Chart.ExtraSymbols.Ref(I).LocationX), Chart.Axis(xi).Scale, Chart.Axis(xi).LogBaseId)
-                    x = AxisGeometry.FindLogPlotLoc(xValue, xValue, Chart.Axis(xi).Intercept, Chart.Axis(xi).Slope)
+                    x = AxisGeometry.ToPixel(xValue, xValue, Chart.Axis(xi).Intercept, Chart.Axis(xi).Slope)
 
 
                     yValue = AxisRangeCalculator.TransformValue(CDbl(Chart.ExtraSymbols.Ref(I).LocationY), Chart.Axis(yi).Scale, Chart.Axis(yi).LogBaseId)
-                    y = AxisGeometry.FindLogPlotLoc(yValue, yValue, Chart.Axis(yi).Intercept, Chart.Axis(yi).Slope)
+                    y = AxisGeometry.ToPixel(yValue, yValue, Chart.Axis(yi).Intercept, Chart.Axis(yi).Slope)
 
 
                     If (Chart.Meta.Rotated) Then

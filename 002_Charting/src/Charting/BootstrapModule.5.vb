@@ -1136,8 +1136,8 @@ Partial Module BootstrapModule
                 '------------------------------------------
                 '   Determine Meta File Translation Parameters
                 '------------------------------------------
-                Call AxisGeometry.ComputeTranslation(e.Meta.Min(e.Meta.iY), e.Meta.Max(e.Meta.iY), e.Meta.AxisLoc(3), e.Meta.AxisLoc(2), e.Meta.Intercept(e.Meta.iY), e.Meta.Slope(e.Meta.iY))
-                Call AxisGeometry.ComputeTranslation(e.Meta.Min(e.Meta.iX), e.Meta.Max(e.Meta.iX), e.Meta.AxisLoc(0), e.Meta.AxisLoc(1), e.Meta.Intercept(e.Meta.iX), e.Meta.Slope(e.Meta.iX))
+                Call AxisGeometry.ComputeSlopeIntercept(e.Meta.Min(e.Meta.iY), e.Meta.Max(e.Meta.iY), e.Meta.AxisLoc(3), e.Meta.AxisLoc(2), e.Meta.Intercept(e.Meta.iY), e.Meta.Slope(e.Meta.iY))
+                Call AxisGeometry.ComputeSlopeIntercept(e.Meta.Min(e.Meta.iX), e.Meta.Max(e.Meta.iX), e.Meta.AxisLoc(0), e.Meta.AxisLoc(1), e.Meta.Intercept(e.Meta.iX), e.Meta.Slope(e.Meta.iX))
 
                 ' Both axes of each X or Y pair share one translation, so primary and secondary
                 ' ticks line up.
@@ -1332,9 +1332,9 @@ Partial Module BootstrapModule
                                                 ' X uses Axis(2) while the range test above uses
                                                 ' Axis(3). Both were given the same translation, so
                                                 ' the two stay consistent.
-                                                Xp = AxisGeometry.ToDevice(.predictedSums(N), .predictedSums(N), e.Axis(2).Intercept, e.Axis(2).Slope)
+                                                Xp = AxisGeometry.ToPixel(.predictedSums(N), .predictedSums(N), e.Axis(2).Intercept, e.Axis(2).Slope)
 
-                                                Yp = AxisGeometry.ToDevice(.YValues(N), .YValues(N), e.Axis(0).Intercept, e.Axis(0).Slope)
+                                                Yp = AxisGeometry.ToPixel(.YValues(N), .YValues(N), e.Axis(0).Intercept, e.Axis(0).Slope)
 
                                                 If (d.SPL.RadiusVar > 0) Then
                                                     If (Not (.ZValues(N) = -1.7E+308)) Then

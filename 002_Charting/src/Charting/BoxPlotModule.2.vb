@@ -545,8 +545,8 @@ Namespace Charting
                     End If
 
                     'Set the intercepts and slopes of both scales
-                    AxisGeometry.SetCoCircuits(e.Meta.Min(yIndex), e.Meta.Max(yIndex), MathHelper.QCShowNum(e.Meta.AxisLoc(e.Meta.LoGrp), 0.0), MathHelper.QCShowNum(e.Meta.AxisLoc(e.Meta.HiGrp), 0.0), e.Meta.Intercept(yIndex), e.Meta.Slope(yIndex))
-                    AxisGeometry.SetCoCircuits(e.Meta.Min(xIndex), e.Meta.Max(xIndex), MathHelper.QCShowNum(e.Meta.AxisLoc(e.Meta.LoNum), 0.0), MathHelper.QCShowNum(e.Meta.AxisLoc(e.Meta.HiNum), 0.0), e.Meta.Intercept(xIndex), e.Meta.Slope(xIndex))
+                    AxisGeometry.ComputeSlopeIntercept(e.Meta.Min(yIndex), e.Meta.Max(yIndex), MathHelper.QCShowNum(e.Meta.AxisLoc(e.Meta.LoGrp), 0.0), MathHelper.QCShowNum(e.Meta.AxisLoc(e.Meta.HiGrp), 0.0), e.Meta.Intercept(yIndex), e.Meta.Slope(yIndex))
+                    AxisGeometry.ComputeSlopeIntercept(e.Meta.Min(xIndex), e.Meta.Max(xIndex), MathHelper.QCShowNum(e.Meta.AxisLoc(e.Meta.LoNum), 0.0), MathHelper.QCShowNum(e.Meta.AxisLoc(e.Meta.HiNum), 0.0), e.Meta.Intercept(xIndex), e.Meta.Slope(xIndex))
 
                     ' The group axes take the xIndex slope and intercept, and the numeric axes
                     ' take the yIndex ones, matching the Min/Max pairs copied from those axes

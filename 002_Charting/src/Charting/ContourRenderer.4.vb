@@ -50,8 +50,8 @@ Namespace Charting
                 dataY = AxisRangeCalculator.TransformValue(data(index).Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
                 ' A scaled value of -1.7E+308 on either axis leaves the point undrawn.
                 If dataX <> -1.7E+308 And dataY <> -1.7E+308 Then
-                    px = AxisGeometry.Rescale(dataX, dataX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-                    py = AxisGeometry.Rescale(dataY, dataY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+                    px = AxisGeometry.ToPixel(dataX, dataX, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+                    py = AxisGeometry.ToPixel(dataY, dataY, plot.Axis(0).Intercept, plot.Axis(0).Slope)
 
                     If stage = 11 AndAlso plot.ShowDataSymbol = 1 Then
                         Call LineRenderer.DrawSymbol(plot.DataSymbol, px, py, gr)
@@ -74,11 +74,11 @@ Namespace Charting
                 scaledXMax = AxisRangeCalculator.TransformValue(xMax, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
                 scaledYMax = AxisRangeCalculator.TransformValue(yMax, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
 
-                plotLeft = AxisGeometry.Rescale(scaledXMin, scaledXMin, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-                plotBottom = AxisGeometry.Rescale(scaledYMin, scaledYMin, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+                plotLeft = AxisGeometry.ToPixel(scaledXMin, scaledXMin, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+                plotBottom = AxisGeometry.ToPixel(scaledYMin, scaledYMin, plot.Axis(0).Intercept, plot.Axis(0).Slope)
 
-                plotRight = AxisGeometry.Rescale(scaledXMax, scaledXMax, plot.Axis(2).Intercept, plot.Axis(2).Slope)
-                plotTop = AxisGeometry.Rescale(scaledYMax, scaledYMax, plot.Axis(0).Intercept, plot.Axis(0).Slope)
+                plotRight = AxisGeometry.ToPixel(scaledXMax, scaledXMax, plot.Axis(2).Intercept, plot.Axis(2).Slope)
+                plotTop = AxisGeometry.ToPixel(scaledYMax, scaledYMax, plot.Axis(0).Intercept, plot.Axis(0).Slope)
 
                 'cell size ----- horizontal ------- vertical
                 cellWidth = (plotRight - plotLeft) / plot.GradientResolution
@@ -494,8 +494,8 @@ Namespace Charting
                         scaledX = AxisRangeCalculator.TransformValue(CDbl(.LocationX), plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
                         scaledY = AxisRangeCalculator.TransformValue(CDbl(.LocationY), plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
                         'transform to draw coordinates
-                        px = CInt(AxisGeometry.Rescale(scaledX, scaledX, plot.Axis(2).Intercept, plot.Axis(2).Slope))
-                        py = CInt(AxisGeometry.Rescale(scaledY, scaledY, plot.Axis(0).Intercept, plot.Axis(0).Slope))
+                        px = CInt(AxisGeometry.ToPixel(scaledX, scaledX, plot.Axis(2).Intercept, plot.Axis(2).Slope))
+                        py = CInt(AxisGeometry.ToPixel(scaledY, scaledY, plot.Axis(0).Intercept, plot.Axis(0).Slope))
                         Call LineRenderer.DrawSymbol(plot.ExtraSymbols.Group(k), px, py, gr)
                     End If
                 End With

@@ -258,9 +258,9 @@ Partial Module ContourRenderer
                 Yv = R.RefVals(0).RefValTxt.LocationV(0)
 
                 ' X position of label
-                XStart = CInt(AxisGeometry.XYPointRelToAbs(XAxis.Ref.Minimum, XAxis.Ref.Minimum, XAxis.Intercept, XAxis.Slope))
-                XPos = CInt(AxisGeometry.XYPointRelToAbs(XAxis.Ref.Maximum, XAxis.Ref.Maximum, XAxis.Intercept, XAxis.Slope))
-                XAxPos = CInt(AxisGeometry.XYPointRelToAbs(Xh, Xh, XAxis.Intercept, XAxis.Slope))
+                XStart = CInt(AxisGeometry.ToPixel(XAxis.Ref.Minimum, XAxis.Ref.Minimum, XAxis.Intercept, XAxis.Slope))
+                XPos = CInt(AxisGeometry.ToPixel(XAxis.Ref.Maximum, XAxis.Ref.Maximum, XAxis.Intercept, XAxis.Slope))
+                XAxPos = CInt(AxisGeometry.ToPixel(Xh, Xh, XAxis.Intercept, XAxis.Slope))
                 ' If the label would run past the device position of the X maximum, it moves left
                 ' by its own width. For example, label start 480, width 40 and axis end 500 gives
                 ' 520 > 500, so the label starts at 440.
@@ -269,9 +269,9 @@ Partial Module ContourRenderer
                 End If
 
                 ' Y position of label 
-                YStart = CInt(AxisGeometry.XYPointRelToAbs(YAxis.Ref.Minimum, YAxis.Ref.Minimum, YAxis.Intercept, YAxis.Slope))
-                YPos = CInt(AxisGeometry.XYPointRelToAbs(YAxis.Ref.Maximum, YAxis.Ref.Maximum, YAxis.Intercept, YAxis.Slope))
-                YAxPos = CInt(AxisGeometry.XYPointRelToAbs(Yv, Yv, YAxis.Intercept, YAxis.Slope))
+                YStart = CInt(AxisGeometry.ToPixel(YAxis.Ref.Minimum, YAxis.Ref.Minimum, YAxis.Intercept, YAxis.Slope))
+                YPos = CInt(AxisGeometry.ToPixel(YAxis.Ref.Maximum, YAxis.Ref.Maximum, YAxis.Intercept, YAxis.Slope))
+                YAxPos = CInt(AxisGeometry.ToPixel(Yv, Yv, YAxis.Intercept, YAxis.Slope))
                 ' If the anchor sits at or beyond the device position of the Y minimum, the label
                 ' is offset by its text height. This keeps it on the axis side.
                 If YAxPos >= YStart Then

@@ -306,8 +306,8 @@ Partial Module KMPlotHelpers
 
 					label.LocationH(0) = value
 					label.LocationV(0) = yAxis.Ref.Minimum
-					axisEdge = CInt(AxisGeometry.GetXYFromData(xAxis.Ref.Maximum, xAxis.Ref.Maximum, xAxis.Intercept, xAxis.Slope))
-					valuePos = CInt(AxisGeometry.GetXYFromData(value, value, xAxis.Intercept, xAxis.Slope))
+					axisEdge = CInt(AxisGeometry.ToPixel(xAxis.Ref.Maximum, xAxis.Ref.Maximum, xAxis.Intercept, xAxis.Slope))
+					valuePos = CInt(AxisGeometry.ToPixel(value, value, xAxis.Intercept, xAxis.Slope))
 
 					'X shift to place text versus top
 					'If too long, shift to the left
@@ -326,8 +326,8 @@ Partial Module KMPlotHelpers
 
 					label.LocationH(0) = xAxis.Ref.Minimum
 					label.LocationV(0) = value
-					axisEdge = CInt(AxisGeometry.GetXYFromData(yAxis.Ref.Maximum, yAxis.Ref.Maximum, yAxis.Intercept, yAxis.Slope))
-					valuePos = CInt(AxisGeometry.GetXYFromData(value, value, yAxis.Intercept, yAxis.Slope))
+					axisEdge = CInt(AxisGeometry.ToPixel(yAxis.Ref.Maximum, yAxis.Ref.Maximum, yAxis.Intercept, yAxis.Slope))
+					valuePos = CInt(AxisGeometry.ToPixel(value, value, yAxis.Intercept, yAxis.Slope))
 
 					' Same test vertically: when the label would pass the top axis edge, it goes
 					' to the other side of the line.
