@@ -72,8 +72,8 @@ XXX:
             End With
 
             ' SPACE FOR THE BOTTOM AXIS
-            MajorTick = GeometryUtil.iMaxVal(.Axis(2).TickMajor)
-            MinorTick = GeometryUtil.iMaxVal(.Axis(2).TickMinor)
+            MajorTick = GeometryUtil.GetTic(.Axis(2).TickMajor)
+            MinorTick = GeometryUtil.GetTic(.Axis(2).TickMinor)
             ' Set to zero on every pass before ScaleValue is given it.
             .Axis(2).DataTickLength = 0
             .Meta.AxisLoc(2) += MathHelper.ScaleValue(MajorTick, MinorTick, .Axis(2).DataTickLength)
@@ -122,8 +122,8 @@ XXX:
             End If
 
             ' SPACE FOR MAJOR AND MINOR TICS
-            MajorTick = GeometryUtil.iMaxVal(.Axis(3).TickMajor)
-            MinorTick = GeometryUtil.iMaxVal(.Axis(3).TickMinor)
+            MajorTick = GeometryUtil.GetTic(.Axis(3).TickMajor)
+            MinorTick = GeometryUtil.GetTic(.Axis(3).TickMinor)
             .Axis(3).DataTickLength = 0
             TopLoc += MathHelper.ScaleValue(MajorTick, MinorTick, .Axis(3).DataTickLength)
 
@@ -234,8 +234,8 @@ YY:
             End With
 
             ' SPACE FOR THE LEFT AXIS
-            MajorTick = GeometryUtil.iMaxVal(.Axis(0).TickMajor)
-            MinorTick = GeometryUtil.iMaxVal(.Axis(0).TickMinor)
+            MajorTick = GeometryUtil.GetTic(.Axis(0).TickMajor)
+            MinorTick = GeometryUtil.GetTic(.Axis(0).TickMinor)
             .Axis(0).DataTickLength = 0
             .Meta.AxisLoc(0) += MathHelper.ScaleValue(MajorTick, MinorTick, .Axis(0).DataTickLength)
 
@@ -263,8 +263,8 @@ YY:
             .Meta.AxisLineLoc(1) = RightLoc
 
             ' SPACE FOR MAJOR AND MINOR TICS FOR THE RIGHT AXIS
-            MajorTick = GeometryUtil.iMaxVal(.Axis(1).TickMajor)
-            MinorTick = GeometryUtil.iMaxVal(.Axis(1).TickMinor)
+            MajorTick = GeometryUtil.GetTic(.Axis(1).TickMajor)
+            MinorTick = GeometryUtil.GetTic(.Axis(1).TickMinor)
             .Axis(1).DataTickLength = 0
             RightLoc += MathHelper.ScaleValue(MajorTick, MinorTick, .Axis(1).DataTickLength)
 

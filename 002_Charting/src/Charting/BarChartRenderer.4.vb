@@ -119,8 +119,8 @@ Partial Module BarChartRenderer
             '
             ' Account for the tick length and width.
             '
-            TickMAx = GeometryUtil.TickSpace(.Axis(L).TickMajor)
-            TickMIx = GeometryUtil.TickSpace(.Axis(L).TickMinor)
+            TickMAx = GeometryUtil.GetTic(.Axis(L).TickMajor)
+            TickMIx = GeometryUtil.GetTic(.Axis(L).TickMinor)
             .Meta.AxisLoc(iY) += MathHelper.ScaleValue(TickMAx, TickMIx, .Axis(L).DataTickLength)
 
             '
@@ -169,8 +169,8 @@ Partial Module BarChartRenderer
             ' way.
             If .Axis(W).Line.Active Then AxLoc += .Axis(W).Line.Group(0).Style.Width / 2
 
-            TickMAx = GeometryUtil.TickSpace(.Axis(W).TickMajor)
-            TickMIx = GeometryUtil.TickSpace(.Axis(W).TickMinor)
+            TickMAx = GeometryUtil.GetTic(.Axis(W).TickMajor)
+            TickMIx = GeometryUtil.GetTic(.Axis(W).TickMinor)
 
             ' Account for the tick length and width.
             AxLoc += MathHelper.ScaleValue(TickMAx, TickMIx, .Axis(W).DataTickLength)
@@ -268,8 +268,8 @@ Partial Module BarChartRenderer
                 End If
             End With
 
-            TickMAx = GeometryUtil.TickSpace(.Axis(sIndex).TickMajor)
-            TickMIx = GeometryUtil.TickSpace(.Axis(sIndex).TickMinor)
+            TickMAx = GeometryUtil.GetTic(.Axis(sIndex).TickMajor)
+            TickMIx = GeometryUtil.GetTic(.Axis(sIndex).TickMinor)
             .Meta.AxisLoc(o) += MathHelper.ScaleValue(TickMAx, TickMIx, .Axis(sIndex).DataTickLength)
 
             ' After accounting for the label and tick, we add half the line
@@ -292,8 +292,8 @@ Partial Module BarChartRenderer
             ' side is built outward from the data area. The tick is added before the half width,
             ' the reverse of the left side's order.
             .Meta.AxisLineLoc(c) = RtLoc
-            TickMAx = GeometryUtil.TickSpace(.Axis(j).TickMajor)
-            TickMIx = GeometryUtil.TickSpace(.Axis(j).TickMinor)
+            TickMAx = GeometryUtil.GetTic(.Axis(j).TickMajor)
+            TickMIx = GeometryUtil.GetTic(.Axis(j).TickMinor)
 
             ' Account for the tick length and width.
             RtLoc = RtLoc + MathHelper.ScaleValue(TickMAx, TickMIx, .Axis(j).DataTickLength)

@@ -69,19 +69,19 @@ Partial Module BootstrapModule
 
         'Setup bars, ticks and lines
         If plot.DataBar(0).Active <> 0 And objectType = 24 Then
-            AxisGeometry.SetupDataBar(0, groupCount, plot.DataBar(0), leftBars, leftBarLines, plot.Symbols)
+            AxisGeometry.SetupBarLines(0, groupCount, plot.DataBar(0), leftBars, leftBarLines, plot.Symbols)
         End If
 
         If plot.DataBar(1).Active <> 0 And objectType = 24 Then
-            AxisGeometry.SetupDataBar(0, groupCount, plot.DataBar(1), rightBars, rightBarLines, plot.Symbols)
+            AxisGeometry.SetupBarLines(0, groupCount, plot.DataBar(1), rightBars, rightBarLines, plot.Symbols)
         End If
 
         If plot.DataBar(2).Active <> 0 And objectType = 24 Then
-            AxisGeometry.SetupDataBar(1, groupCount, plot.DataBar(2), topBars, topBarLines, plot.Symbols)
+            AxisGeometry.SetupBarLines(1, groupCount, plot.DataBar(2), topBars, topBarLines, plot.Symbols)
         End If
 
         If plot.DataBar(3).Active <> 0 And objectType = 24 Then
-            AxisGeometry.SetupDataBar(1, groupCount, plot.DataBar(3), bottomBars, bottomBarLines, plot.Symbols)
+            AxisGeometry.SetupBarLines(1, groupCount, plot.DataBar(3), bottomBars, bottomBarLines, plot.Symbols)
         End If
 
         If worker.CancellationPending = True Then Exit Sub
@@ -172,10 +172,10 @@ Partial Module BootstrapModule
                             If yValue <= plot.Axis(0).Ref.Maximum Then
                                 If xValue >= plot.Axis(3).Ref.Minimum Then
                                     If xValue <= plot.Axis(3).Ref.Maximum Then
-                                        AxisGeometry.DrawDataBar(0, groupIndex, xPixel, leftEdge, xMaxPixel, yPixel, yMinPixel, yMaxPixel, plot.Axis(0).Line.Group(0).Style.Width, plot.Axis(0).Line.Active, plot.DataBar(0), _
+                                        AxisGeometry.DrawBar(0, groupIndex, xPixel, leftEdge, xMaxPixel, yPixel, yMinPixel, yMaxPixel, plot.Axis(0).Line.Group(0).Style.Width, plot.Axis(0).Line.Active, plot.DataBar(0), _
                                         leftBars(groupIndex), leftBarLines(groupIndex), gr)
                                     Else
-                                        AxisGeometry.DrawDataBar(0, groupIndex, rightEdge, leftEdge, rightEdge, yPixel, yMinPixel, yMaxPixel, plot.Axis(0).Line.Group(0).Style.Width, plot.Axis(0).Line.Active, plot.DataBar(0), _
+                                        AxisGeometry.DrawBar(0, groupIndex, rightEdge, leftEdge, rightEdge, yPixel, yMinPixel, yMaxPixel, plot.Axis(0).Line.Group(0).Style.Width, plot.Axis(0).Line.Active, plot.DataBar(0), _
                                         leftBars(groupIndex), leftBarLines(groupIndex), gr)
                                     End If
                                 End If
@@ -189,10 +189,10 @@ Partial Module BootstrapModule
                             If yValue <= plot.Axis(0).Ref.Maximum Then
                                 If xValue <= plot.Axis(3).Ref.Maximum Then
                                     If xValue >= plot.Axis(3).Ref.Minimum Then
-                                        AxisGeometry.DrawDataBar(1, groupIndex, xPixel, xMinPixel, rightEdge, yPixel, yMinPixel, yMaxPixel, plot.Axis(1).Line.Group(0).Style.Width, plot.Axis(1).Line.Active, plot.DataBar(1), _
+                                        AxisGeometry.DrawBar(1, groupIndex, xPixel, xMinPixel, rightEdge, yPixel, yMinPixel, yMaxPixel, plot.Axis(1).Line.Group(0).Style.Width, plot.Axis(1).Line.Active, plot.DataBar(1), _
                                         rightBars(groupIndex), rightBarLines(groupIndex), gr)
                                     Else
-                                        AxisGeometry.DrawDataBar(1, groupIndex, leftEdge, leftEdge, rightEdge, yPixel, yMinPixel, yMaxPixel, plot.Axis(1).Line.Group(0).Style.Width, plot.Axis(1).Line.Active, plot.DataBar(1), _
+                                        AxisGeometry.DrawBar(1, groupIndex, leftEdge, leftEdge, rightEdge, yPixel, yMinPixel, yMaxPixel, plot.Axis(1).Line.Group(0).Style.Width, plot.Axis(1).Line.Active, plot.DataBar(1), _
                                         rightBars(groupIndex), rightBarLines(groupIndex), gr)
                                     End If
                                 End If
@@ -206,10 +206,10 @@ Partial Module BootstrapModule
                             If xValue >= plot.Axis(3).Ref.Minimum Then
                                 If yValue <= plot.Axis(0).Ref.Maximum Then
                                     If yValue >= plot.Axis(0).Ref.Minimum Then
-                                        AxisGeometry.DrawDataBar(2, groupIndex, xPixel, xMinPixel, xMaxPixel, yPixel, yMinPixel, topEdge, plot.Axis(2).Line.Group(0).Style.Width, plot.Axis(2).Line.Active, plot.DataBar(2), _
+                                        AxisGeometry.DrawBar(2, groupIndex, xPixel, xMinPixel, xMaxPixel, yPixel, yMinPixel, topEdge, plot.Axis(2).Line.Group(0).Style.Width, plot.Axis(2).Line.Active, plot.DataBar(2), _
                                         topBars(groupIndex), topBarLines(groupIndex), gr)
                                     Else
-                                        AxisGeometry.DrawDataBar(2, groupIndex, xPixel, xMinPixel, xMaxPixel, bottomEdge, bottomEdge, topEdge, plot.Axis(2).Line.Group(0).Style.Width, plot.Axis(2).Line.Active, plot.DataBar(2), _
+                                        AxisGeometry.DrawBar(2, groupIndex, xPixel, xMinPixel, xMaxPixel, bottomEdge, bottomEdge, topEdge, plot.Axis(2).Line.Group(0).Style.Width, plot.Axis(2).Line.Active, plot.DataBar(2), _
                                         topBars(groupIndex), topBarLines(groupIndex), gr)
                                     End If
                                 End If
@@ -223,10 +223,10 @@ Partial Module BootstrapModule
                             If xValue >= plot.Axis(3).Ref.Minimum Then
                                 If yValue >= plot.Axis(0).Ref.Minimum Then
                                     If yValue <= plot.Axis(0).Ref.Maximum Then
-                                        AxisGeometry.DrawDataBar(3, groupIndex, xPixel, xMinPixel, xMaxPixel, yPixel, bottomEdge, yMaxPixel, plot.Axis(3).Line.Group(0).Style.Width, plot.Axis(3).Line.Active, plot.DataBar(3), _
+                                        AxisGeometry.DrawBar(3, groupIndex, xPixel, xMinPixel, xMaxPixel, yPixel, bottomEdge, yMaxPixel, plot.Axis(3).Line.Group(0).Style.Width, plot.Axis(3).Line.Active, plot.DataBar(3), _
                                         bottomBars(groupIndex), bottomBarLines(groupIndex), gr)
                                     Else
-                                        AxisGeometry.DrawDataBar(3, groupIndex, xPixel, xMinPixel, xMaxPixel, topEdge, bottomEdge, topEdge, plot.Axis(3).Line.Group(0).Style.Width, plot.Axis(3).Line.Active, plot.DataBar(3), _
+                                        AxisGeometry.DrawBar(3, groupIndex, xPixel, xMinPixel, xMaxPixel, topEdge, bottomEdge, topEdge, plot.Axis(3).Line.Group(0).Style.Width, plot.Axis(3).Line.Active, plot.DataBar(3), _
                                         bottomBars(groupIndex), bottomBarLines(groupIndex), gr)
                                     End If
                                 End If

@@ -98,8 +98,8 @@ Partial Module ContourRenderer
 
     'Calculate the amount of spacing
     'required for the axis due to ticks
-    XAxisLabelHeight = GeometryUtil.GetFontHeightInPixels(ContourPlot.Axis(2).TickMajor)
-    XAxisTitleHeight = GeometryUtil.GetFontHeightInPixels(ContourPlot.Axis(2).TickMinor)
+    XAxisLabelHeight = GeometryUtil.GetTic(ContourPlot.Axis(2).TickMajor)
+    XAxisTitleHeight = GeometryUtil.GetTic(ContourPlot.Axis(2).TickMinor)
 
     ContourPlot.Axis(2).DataTickLength = 0
     ContourPlot.Meta.AxisLoc(2) += _
@@ -146,8 +146,8 @@ Partial Module ContourRenderer
     End If
 
     'Calculate the amount of spacing required for the axis due to ticks
-    XAxisLabelHeight = GeometryUtil.GetFontHeightInPixels(ContourPlot.Axis(3).TickMajor)
-    XAxisTitleHeight = GeometryUtil.GetFontHeightInPixels(ContourPlot.Axis(3).TickMinor)
+    XAxisLabelHeight = GeometryUtil.GetTic(ContourPlot.Axis(3).TickMajor)
+    XAxisTitleHeight = GeometryUtil.GetTic(ContourPlot.Axis(3).TickMinor)
 
     ContourPlot.Axis(3).DataTickLength = 0
     i += MathHelper.ScaleValue(XAxisLabelHeight, XAxisTitleHeight, ContourPlot.Axis(3).DataTickLength)
@@ -413,8 +413,8 @@ Partial Module ContourRenderer
     End With
 
     'Add space for ticks
-    XAxisLabelHeight = GeometryUtil.GetFontHeightInPixels(ContourPlot.Axis(0).TickMajor)
-    XAxisTitleHeight = GeometryUtil.GetFontHeightInPixels(ContourPlot.Axis(0).TickMinor)
+    XAxisLabelHeight = GeometryUtil.GetTic(ContourPlot.Axis(0).TickMajor)
+    XAxisTitleHeight = GeometryUtil.GetTic(ContourPlot.Axis(0).TickMinor)
     ContourPlot.Axis(0).DataTickLength = 0
     ContourPlot.Meta.AxisLoc(0) += MathHelper.ScaleValue(XAxisLabelHeight, XAxisTitleHeight, _
     ContourPlot.Axis(0).DataTickLength)
@@ -441,8 +441,8 @@ Partial Module ContourRenderer
     ContourPlot.Meta.AxisLineLoc(1) = i
 
     'Calculate the amount of spacing required for the axis due to ticks
-    XAxisLabelHeight = GeometryUtil.GetFontHeightInPixels(ContourPlot.Axis(1).TickMajor)
-    XAxisTitleHeight = GeometryUtil.GetFontHeightInPixels(ContourPlot.Axis(1).TickMinor)
+    XAxisLabelHeight = GeometryUtil.GetTic(ContourPlot.Axis(1).TickMajor)
+    XAxisTitleHeight = GeometryUtil.GetTic(ContourPlot.Axis(1).TickMinor)
 
     ContourPlot.Axis(1).DataTickLength = 0
     i += MathHelper.ScaleValue(XAxisLabelHeight, XAxisTitleHeight, ContourPlot.Axis(1).DataTickLength)

@@ -77,8 +77,8 @@ Partial Module KMPlotHelpers
             End If
         End With
 
-        i = GeometryUtil.DisplayTickCount(d.Axis(2).TickMajor)
-        j = GeometryUtil.DisplayTickCount(d.Axis(2).TickMinor)
+        i = GeometryUtil.GetTic(d.Axis(2).TickMajor)
+        j = GeometryUtil.GetTic(d.Axis(2).TickMinor)
         d.Axis(2).DataTickLength = 0
         d.Meta.AxisLoc(2) = d.Meta.AxisLoc(2) + MathHelper.TickAxisExtent(i, j, d.Axis(2).DataTickLength)
 
@@ -108,8 +108,8 @@ Partial Module KMPlotHelpers
 
         If d.Axis(3).Line.Active <> 0 Then ir = CInt(ir + d.Axis(3).Line.Group(0).Style.Width / 2)
 
-        i = GeometryUtil.DisplayTickCount(d.Axis(3).TickMajor)
-        j = GeometryUtil.DisplayTickCount(d.Axis(3).TickMinor)
+        i = GeometryUtil.GetTic(d.Axis(3).TickMajor)
+        j = GeometryUtil.GetTic(d.Axis(3).TickMinor)
         d.Axis(3).DataTickLength = 0
         ir = ir + MathHelper.TickAxisExtent(i, j, d.Axis(3).DataTickLength)
 
@@ -206,8 +206,8 @@ Partial Module KMPlotHelpers
             End If
         End With
 
-        i = GeometryUtil.DisplayTickCount(d.Axis(0).TickMajor)
-        j = GeometryUtil.DisplayTickCount(d.Axis(0).TickMinor)
+        i = GeometryUtil.GetTic(d.Axis(0).TickMajor)
+        j = GeometryUtil.GetTic(d.Axis(0).TickMinor)
 
         d.Axis(0).DataTickLength = 0
 
@@ -226,8 +226,8 @@ Partial Module KMPlotHelpers
         jr = jr + d.Meta.iExtend(1)
         d.Meta.AxisLineLoc(1) = jr
 
-        i = GeometryUtil.DisplayTickCount(d.Axis(1).TickMajor)
-        j = GeometryUtil.DisplayTickCount(d.Axis(1).TickMinor)
+        i = GeometryUtil.GetTic(d.Axis(1).TickMajor)
+        j = GeometryUtil.GetTic(d.Axis(1).TickMinor)
         d.Axis(1).DataTickLength = 0
         jr = jr + MathHelper.TickAxisExtent(i, j, d.Axis(1).DataTickLength)
 
