@@ -45,8 +45,8 @@ Partial Module BootstrapModule
                 LineRenderer.InitAxisLabels(e.Axis, d.SPL.Labels)
                 ' The secondary X and Y axes (2 and 3) take their settings from axes 0 and 1
                 ' before any axis is initialized, so InitAxis works on the copied settings.
-                AxisRangeCalculator.CopyAxisSettings(e.Axis(2), e.Axis(0))
-                AxisRangeCalculator.CopyAxisSettings(e.Axis(3), e.Axis(1))
+                AxisRangeCalculator.LinkAxes(e.Axis(2), e.Axis(0))
+                AxisRangeCalculator.LinkAxes(e.Axis(3), e.Axis(1))
                 '----------------------------
                 ChartAxisHelpers.InitAxis(2, e.Axis(2))
                 ChartAxisHelpers.InitAxis(3, e.Axis(3))
@@ -1136,8 +1136,8 @@ Partial Module BootstrapModule
                 '------------------------------------------
                 '   Determine Meta File Translation Parameters
                 '------------------------------------------
-                Call AxisGeometry.ComputeTranslation(e.Meta.Min(e.Meta.iY), e.Meta.Max(e.Meta.iY), e.Meta.AxisLoc(3), e.Meta.AxisLoc(2), e.Meta.Intercept(e.Meta.iY), e.Meta.Slope(e.Meta.iY))
-                Call AxisGeometry.ComputeTranslation(e.Meta.Min(e.Meta.iX), e.Meta.Max(e.Meta.iX), e.Meta.AxisLoc(0), e.Meta.AxisLoc(1), e.Meta.Intercept(e.Meta.iX), e.Meta.Slope(e.Meta.iX))
+                Call AxisGeometry.ComputeSlopeIntercept(e.Meta.Min(e.Meta.iY), e.Meta.Max(e.Meta.iY), e.Meta.AxisLoc(3), e.Meta.AxisLoc(2), e.Meta.Intercept(e.Meta.iY), e.Meta.Slope(e.Meta.iY))
+                Call AxisGeometry.ComputeSlopeIntercept(e.Meta.Min(e.Meta.iX), e.Meta.Max(e.Meta.iX), e.Meta.AxisLoc(0), e.Meta.AxisLoc(1), e.Meta.Intercept(e.Meta.iX), e.Meta.Slope(e.Meta.iX))
 
                 ' Both axes of each X or Y pair share one translation, so primary and secondary
                 ' ticks line up.
@@ -1332,9 +1332,9 @@ Partial Module BootstrapModule
                                                 ' X uses Axis(2) while the range test above uses
                                                 ' Axis(3). Both were given the same translation, so
                                                 ' the two stay consistent.
-                                                Xp = AxisGeometry.ToDevice(.predictedSums(N), .predictedSums(N), e.Axis(2).Intercept, e.Axis(2).Slope)
+                                                Xp = AxisGeometry.ToPixel(.predictedSums(N), .predictedSums(N), e.Axis(2).Intercept, e.Axis(2).Slope)
 
-                                                Yp = AxisGeometry.ToDevice(.YValues(N), .YValues(N), e.Axis(0).Intercept, e.Axis(0).Slope)
+                                                Yp = AxisGeometry.ToPixel(.YValues(N), .YValues(N), e.Axis(0).Intercept, e.Axis(0).Slope)
 
                                                 If (d.SPL.RadiusVar > 0) Then
                                                     If (Not (.ZValues(N) = -1.7E+308)) Then

@@ -50,8 +50,8 @@ Partial Friend Module KMPlotHelpers
                 L.Axis(3).DisplayIndexes = L.XDisplayIndexes
 
                 'determine graph scale size
-                AxisRangeCalculator.GraphScaleSize(L.Axis(2), L.Axis(0))
-                AxisRangeCalculator.GraphScaleSize(L.Axis(3), L.Axis(1))
+                AxisRangeCalculator.LinkAxes(L.Axis(2), L.Axis(0))
+                AxisRangeCalculator.LinkAxes(L.Axis(3), L.Axis(1))
 
                 'get pretty axes
                 ChartAxisHelpers.InitAxis(2, L.Axis(2))
@@ -303,8 +303,8 @@ Partial Friend Module KMPlotHelpers
                 L.PD.LogScale(L.PD.YIndex) = L.Axis(0).Scale
                 ' Axis limits are set from the combined extents before the labels and scales are
                 ' built.
-                AxisRangeCalculator.SetGraphMinMax(L.Axis(2), L.Axis(3), dMin, dMax)
-                AxisRangeCalculator.SetGraphMinMax(L.Axis(0), L.Axis(1), zMin, zMax)
+                AxisRangeCalculator.SetAxisRange(L.Axis(2), L.Axis(3), dMin, dMax)
+                AxisRangeCalculator.SetAxisRange(L.Axis(0), L.Axis(1), zMin, zMax)
 
                 ChartHelpers.BuildLabelText(L.Axis(2).Label, p.SpInParms)
                 ChartHelpers.BuildLabelText(L.Axis(3).Label, p.SpInParms)
@@ -468,8 +468,8 @@ Partial Friend Module KMPlotHelpers
                 If L.PD.ShowInteriorFill <> 0 Then LineRenderer.FillBoxGDI(L.PD.InteriorTransparency, L.PD.InteriorFill, XL, XR, YL, YH, Gr)
                 ' This must follow LayoutPlotArea, which places AxisLoc. Y passes the axis
                 ' locations in the reverse order to X, so the Y minimum maps to AxisLoc(3).
-                AxisGeometry.GetInterceptSlope(L.Meta.Min(L.Meta.iY), L.Meta.Max(L.Meta.iY), L.Meta.AxisLoc(3), L.Meta.AxisLoc(2), L.Meta.Intercept(L.Meta.iY), L.Meta.Slope(L.Meta.iY))
-                AxisGeometry.GetInterceptSlope(L.Meta.Min(L.Meta.iX), L.Meta.Max(L.Meta.iX), L.Meta.AxisLoc(0), L.Meta.AxisLoc(1), L.Meta.Intercept(L.Meta.iX), L.Meta.Slope(L.Meta.iX))
+                AxisGeometry.ComputeSlopeIntercept(L.Meta.Min(L.Meta.iY), L.Meta.Max(L.Meta.iY), L.Meta.AxisLoc(3), L.Meta.AxisLoc(2), L.Meta.Intercept(L.Meta.iY), L.Meta.Slope(L.Meta.iY))
+                AxisGeometry.ComputeSlopeIntercept(L.Meta.Min(L.Meta.iX), L.Meta.Max(L.Meta.iX), L.Meta.AxisLoc(0), L.Meta.AxisLoc(1), L.Meta.Intercept(L.Meta.iX), L.Meta.Slope(L.Meta.iX))
                 ' Both axes of a pair share one intercept and slope, so they always map values to
                 ' the same positions.
                 L.Axis(3).Intercept = L.Meta.Intercept(L.Meta.iX)

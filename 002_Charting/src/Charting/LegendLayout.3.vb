@@ -15,7 +15,7 @@ Partial Module LegendLayout
 			Select Case plot.Legend.EntryOrder(i)
 				Case 0
 					'plot the symbols
-					DrawLegendSymbols(plotId, plot.PD.NumGroups, plot.Symbols, plot.Legend, gr)
+					DrawGroupSymbolEntries(plotId, plot.PD.NumGroups, plot.Symbols, plot.Legend, gr)
 				Case 1
 					'plot the connecting lines
 					Dim lines(17) As ChartStructures.LineType
@@ -87,7 +87,7 @@ Partial Module LegendLayout
 					DrawVerticalLabels(plotId, plot.NumLines, plot.Legend, plot.ExtraLines, plot.Line, gr)
 				Case 3
 					'plot the extra symbols
-					DrawExtraSymbols(plotId, plot.Legend, plot.ExtraSymbols, gr)
+					DrawExtraSymbolEntries(plotId, plot.Legend, plot.ExtraSymbols, gr)
 			End Select
 		Next i
 	End Sub
@@ -100,7 +100,7 @@ Partial Module LegendLayout
 			Select Case plot.Legend.EntryOrder(i)
 				Case 0
 					'plot the symbols
-					DrawLegendSymbols(plotId, plot.PD.NumGroups, plot.Symbols, plot.Legend, gr)
+					DrawGroupSymbolEntries(plotId, plot.PD.NumGroups, plot.Symbols, plot.Legend, gr)
 				Case 1
 					'plot the connecting lines
 					Dim lines(19) As ChartStructures.LineType
@@ -129,7 +129,7 @@ Partial Module LegendLayout
 					DrawVerticalLabels(plotId, plot.NumLines, plot.Legend, plot.ExtraLines, plot.Line, gr)
 				Case 3
 					'plot the extra symbols
-					DrawExtraSymbols(plotId, plot.Legend, plot.ExtraSymbols, gr)
+					DrawExtraSymbolEntries(plotId, plot.Legend, plot.ExtraSymbols, gr)
 			End Select
 		Next i
 	End Sub
