@@ -626,15 +626,15 @@ Namespace BRAVATRO
 
 
 
-    ''' <summary>
-    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
-    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
-    ''' their order (reading and set-up first).
-    ''' </summary>
-    Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
-        FieldTable = Records
-        PanelForm = Frm
-        InitRulers()
-    End Sub
+        ''' <summary>
+        ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+        ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+        ''' their order (reading and set-up first).
+        ''' </summary>
+        Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+            FieldTable = Records
+            PanelForm = Frm
+            InitRulers()
+        End Sub
     End Class
 End Namespace

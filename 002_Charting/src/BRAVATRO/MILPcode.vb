@@ -334,17 +334,17 @@ Public NotInheritable Class MILPcode
 
 	End Sub
 
-    ''' <summary>
-    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
-    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
-    ''' their order (reading and set-up first).
-    ''' </summary>
-    Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
-        FieldTable = Records
-        Panel = Frm
-        PrintSolution()
-        PrintConstraints()
-        PrintCoefficients()
-    End Sub
+	''' <summary>
+	''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+	''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+	''' their order (reading and set-up first).
+	''' </summary>
+	Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+		FieldTable = Records
+		Panel = Frm
+		PrintSolution()
+		PrintConstraints()
+		PrintCoefficients()
+	End Sub
 End Class
 End Namespace

@@ -540,19 +540,19 @@ Namespace BRAVATRO
         End Sub
 
 
-    ''' <summary>
-    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
-    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
-    ''' their order (reading and set-up first).
-    ''' </summary>
-    Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
-        FieldTable = Records
-        PanelFrm = Frm
-        ReadData()
-        Solve()
-        PrintNodeSummary()
-        PrintFlows()
-        PrintArcs()
-    End Sub
+        ''' <summary>
+        ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+        ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+        ''' their order (reading and set-up first).
+        ''' </summary>
+        Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+            FieldTable = Records
+            PanelFrm = Frm
+            ReadData()
+            Solve()
+            PrintNodeSummary()
+            PrintFlows()
+            PrintArcs()
+        End Sub
     End Class
 End Namespace

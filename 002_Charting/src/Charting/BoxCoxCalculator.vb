@@ -670,15 +670,15 @@ Namespace Charting
         End Sub
 #End Region
 
-    ''' <summary>
-    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
-    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
-    ''' their order (reading and set-up first).
-    ''' </summary>
-    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
-        FieldTable = Records
-        PF = Frm
-        DefineScatPlotFrm1()
-    End Sub
+        ''' <summary>
+        ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+        ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+        ''' their order (reading and set-up first).
+        ''' </summary>
+        Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+            FieldTable = Records
+            PF = Frm
+            DefineScatPlotFrm1()
+        End Sub
     End Class
 End Namespace

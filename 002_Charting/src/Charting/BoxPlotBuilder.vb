@@ -139,21 +139,21 @@ Namespace Charting
         End Sub
 
 
-    ''' <summary>
-    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
-    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold.
-    ''' PlotNo picks the step in the order the fragment holds them (75: one chart per factor level,
-    ''' 76: one grouped chart); ModeNo (0 or 2) is Mode, which factor the charts run over.
-    ''' </summary>
-    Public Sub Run(ByVal PlotNo As Integer, ByVal ModeNo As Integer, ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
-        dataRecords = Records
-        panel = Frm
-        Mode = ModeNo
-        If PlotNo = 75 Then
-            TransposeANOVAVars()
-        Else
-            PrepareXYANOVAVars()
-        End If
-    End Sub
+        ''' <summary>
+        ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+        ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold.
+        ''' PlotNo picks the step in the order the fragment holds them (75: one chart per factor level,
+        ''' 76: one grouped chart); ModeNo (0 or 2) is Mode, which factor the charts run over.
+        ''' </summary>
+        Public Sub Run(ByVal PlotNo As Integer, ByVal ModeNo As Integer, ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+            dataRecords = Records
+            panel = Frm
+            Mode = ModeNo
+            If PlotNo = 75 Then
+                TransposeANOVAVars()
+            Else
+                PrepareXYANOVAVars()
+            End If
+        End Sub
     End Class
 End Namespace

@@ -303,25 +303,25 @@ Friend NotInheritable Partial Class ClusterAnalysis3
 		End If
 	End Sub
 
-    ''' <summary>
-    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
-    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
-    ''' their order (reading and set-up first).
-    ''' </summary>
-    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
-        Sections = Records
-        Panel = Frm
-        Initialize()
-        ComputeClusters()
-        BuildPairwisePlots()
-        DrawVariablePlot()
-        AssignMatrixVariables()
-        SetPageTitles()
-        RenderPercentTable()
-        RenderMatrixTable()
-        RenderScoreTable()
-        WriteComparisonTable()
-        WriteHistogramRows()
-    End Sub
+	''' <summary>
+	''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+	''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+	''' their order (reading and set-up first).
+	''' </summary>
+	Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+		Sections = Records
+		Panel = Frm
+		Initialize()
+		ComputeClusters()
+		BuildPairwisePlots()
+		DrawVariablePlot()
+		AssignMatrixVariables()
+		SetPageTitles()
+		RenderPercentTable()
+		RenderMatrixTable()
+		RenderScoreTable()
+		WriteComparisonTable()
+		WriteHistogramRows()
+	End Sub
 End Class
 End Namespace

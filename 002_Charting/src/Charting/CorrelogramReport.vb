@@ -358,32 +358,32 @@ Partial Friend NotInheritable Class CorrelogramReport
 		Next LastIndex
 	End Sub
 
-    ''' <summary>
-    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
-    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
-    ''' their order (reading and set-up first).
-    ''' </summary>
-    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
-        Entries = Records
-        Panel = Frm
-        Initialize()
-        ApplyRulerSettings()
-        ComputeRanks()
-        ComputeCorrelations()
-        WriteCorrelationTable()
-        WriteReport()
-        RunDeconvolution()
-        ComputeRegression()
-        RunIterations()
-        WriteSectionPages()
-        WriteSummaryPage()
-        ConfigureMatrix()
-        BuildLinePoints()
-        BuildLinePlot()
-        BuildSummaryPlot()
-        WritePictureSection()
-        BuildLayout()
-        RoundSeries()
-    End Sub
+	''' <summary>
+	''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+	''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+	''' their order (reading and set-up first).
+	''' </summary>
+	Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+		Entries = Records
+		Panel = Frm
+		Initialize()
+		ApplyRulerSettings()
+		ComputeRanks()
+		ComputeCorrelations()
+		WriteCorrelationTable()
+		WriteReport()
+		RunDeconvolution()
+		ComputeRegression()
+		RunIterations()
+		WriteSectionPages()
+		WriteSummaryPage()
+		ConfigureMatrix()
+		BuildLinePoints()
+		BuildLinePlot()
+		BuildSummaryPlot()
+		WritePictureSection()
+		BuildLayout()
+		RoundSeries()
+	End Sub
 End Class
 End Namespace

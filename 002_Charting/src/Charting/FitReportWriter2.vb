@@ -241,33 +241,33 @@ Partial Friend NotInheritable Class FitReportWriter2
   End Sub
 
 
-    ''' <summary>
-    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
-    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
-    ''' their order (reading and set-up first).
-    ''' </summary>
-    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
-        _settingCells = Records
-        _panelForm = Frm
-        ' The fit record carries the settings read from the cells through the fit to the report.
-        Dim fit As CurveFit.CFitType
-        InitializeLabels()
-        ReadInputs(fit)
-        ' A setting that failed its check ends the run with its message in FormError.
-        If fit.FormError <> "" Then Exit Sub
-        PrepareFitSettings(fit)
-        LoadFitSettings(fit)
-        InitializeFit(fit)
-        InitializeFitArrays(fit)
-        BuildModelStrings(fit)
-        ComputeRegression(fit)
-        BuildModelString(fit)
-        ApplyParameterBounds(fit)
-        RunMarquardtFit(fit)
-        SetPlotTitles(fit)
-        StoreResults(fit)
-        WriteAnovaTable(fit)
-        WriteCorrelationTable(fit)
-    End Sub
+  ''' <summary>
+  ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+  ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+  ''' their order (reading and set-up first).
+  ''' </summary>
+  Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+      _settingCells = Records
+      _panelForm = Frm
+      ' The fit record carries the settings read from the cells through the fit to the report.
+      Dim fit As CurveFit.CFitType
+      InitializeLabels()
+      ReadInputs(fit)
+      ' A setting that failed its check ends the run with its message in FormError.
+      If fit.FormError <> "" Then Exit Sub
+      PrepareFitSettings(fit)
+      LoadFitSettings(fit)
+      InitializeFit(fit)
+      InitializeFitArrays(fit)
+      BuildModelStrings(fit)
+      ComputeRegression(fit)
+      BuildModelString(fit)
+      ApplyParameterBounds(fit)
+      RunMarquardtFit(fit)
+      SetPlotTitles(fit)
+      StoreResults(fit)
+      WriteAnovaTable(fit)
+      WriteCorrelationTable(fit)
+  End Sub
 End Class
 End Namespace

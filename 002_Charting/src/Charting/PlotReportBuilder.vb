@@ -136,16 +136,16 @@ Partial Friend NotInheritable Class PlotReportBuilder
 
 #End Region
 
-    ''' <summary>
-    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
-    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold.
-    ''' TableNo is the number the case passes (25 ... 64); the steps that read it are not in the
-    ''' files, only the box-plot step is.
-    ''' </summary>
-    Public Sub Run(ByVal TableNo As Integer, ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
-        dataRecords = Records
-        panel = Frm
-        AddBoxPlot()
-    End Sub
+	''' <summary>
+	''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+	''' the panel, from which the steps read their inputs, and runs the steps the fragments hold.
+	''' TableNo is the number the case passes (25 ... 64); the steps that read it are not in the
+	''' files, only the box-plot step is.
+	''' </summary>
+	Public Sub Run(ByVal TableNo As Integer, ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+		dataRecords = Records
+		panel = Frm
+		AddBoxPlot()
+	End Sub
 End Class
 End Namespace

@@ -309,33 +309,33 @@ Namespace Charting
         End Sub
 
 
-    ''' <summary>
-    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
-    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
-    ''' their order (reading and set-up first).
-    ''' </summary>
-    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
-        _items = Records
-        _panel = Frm
-        ValidateVariables()
-        ComputeStatistics()
-        ComputeCorrelationMatrix()
-        ComputeStatistics2()
-        ComputeResiduals()
-        WriteReport()
-        WriteTitleSection()
-        WriteSummarySection()
-        WriteMatrixTable()
-        BuildFullReport()
-        BuildShortReport()
-        BuildRatingTable()
-        BuildFixedColumnTable()
-        RenderSummaryPage()
-        RenderNotesPage()
-        BuildDetailPage()
-        BuildSummaryTable()
-        BuildPercentPage()
-    End Sub
+        ''' <summary>
+        ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+        ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+        ''' their order (reading and set-up first).
+        ''' </summary>
+        Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+            _items = Records
+            _panel = Frm
+            ValidateVariables()
+            ComputeStatistics()
+            ComputeCorrelationMatrix()
+            ComputeStatistics2()
+            ComputeResiduals()
+            WriteReport()
+            WriteTitleSection()
+            WriteSummarySection()
+            WriteMatrixTable()
+            BuildFullReport()
+            BuildShortReport()
+            BuildRatingTable()
+            BuildFixedColumnTable()
+            RenderSummaryPage()
+            RenderNotesPage()
+            BuildDetailPage()
+            BuildSummaryTable()
+            BuildPercentPage()
+        End Sub
     End Class
 
 End Namespace

@@ -291,32 +291,32 @@ Namespace Charting
         End Sub
 
 
-    ''' <summary>
-    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
-    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
-    ''' their order (reading and set-up first).
-    ''' </summary>
-    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
-        PlotCells = Records
-        Panel = Frm
-        LoadData()
-        CollectUniqueCodes()
-        ValidateParameters()
-        BuildRankedPlot()
-        BuildRankedPlotAlternate()
-        ComputeStatistics()
-        CheckSignPatterns()
-        BuildLongestSequence()
-        ComputeCodes()
-        BuildWrappedSection()
-        BuildStatisticsReport()
-        WriteReport()
-        ComputeSection()
-        BuildReport2()
-        BuildReport()
-        WriteThreeWayTables()
-        WriteSummaryReport()
-    End Sub
+        ''' <summary>
+        ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+        ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+        ''' their order (reading and set-up first).
+        ''' </summary>
+        Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+            PlotCells = Records
+            Panel = Frm
+            LoadData()
+            CollectUniqueCodes()
+            ValidateParameters()
+            BuildRankedPlot()
+            BuildRankedPlotAlternate()
+            ComputeStatistics()
+            CheckSignPatterns()
+            BuildLongestSequence()
+            ComputeCodes()
+            BuildWrappedSection()
+            BuildStatisticsReport()
+            WriteReport()
+            ComputeSection()
+            BuildReport2()
+            BuildReport()
+            WriteThreeWayTables()
+            WriteSummaryReport()
+        End Sub
     End Class
 
 End Namespace

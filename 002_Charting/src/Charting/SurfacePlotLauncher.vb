@@ -81,13 +81,13 @@ Friend NotInheritable Class SurfacePlotLauncher
 		End If
 	End Sub
 
-    ''' <summary>
-    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
-    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold.
-    ''' The steps that build this procedure's input for the parts below are not in the files, so
-    ''' after taking its inputs it starts nothing, like an id with no case.
-    ''' </summary>
-    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
-    End Sub
+	''' <summary>
+	''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+	''' the panel, from which the steps read their inputs, and runs the steps the fragments hold.
+	''' The steps that build this procedure's input for the parts below are not in the files, so
+	''' after taking its inputs it starts nothing, like an id with no case.
+	''' </summary>
+	Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+	End Sub
 End Class
 End Namespace
