@@ -153,8 +153,8 @@ Namespace Charting
 
                     '*****************************************************************************
 
-                    AxisRangeCalculator.SetGroupBounds(e.Axis(e.Meta.HiGrp), e.Axis(e.Meta.LoNum))
-                    AxisRangeCalculator.SetGroupBounds(e.Axis(e.Meta.LoGrp), e.Axis(e.Meta.HiNum))
+                    AxisRangeCalculator.LinkAxes(e.Axis(e.Meta.HiGrp), e.Axis(e.Meta.LoNum))
+                    AxisRangeCalculator.LinkAxes(e.Axis(e.Meta.LoGrp), e.Axis(e.Meta.HiNum))
 
                     ChartAxisHelpers.InitAxis(e.Meta.HiGrp, e.Axis(e.Meta.HiGrp))
                     ChartAxisHelpers.InitAxis(e.Meta.LoGrp, e.Axis(e.Meta.LoGrp))
@@ -398,10 +398,10 @@ Namespace Charting
                     e.PD.LogScale(yIndex) = e.Axis(e.Meta.LoNum).Scale
 
                     'Set Groups
-                    AxisRangeCalculator.SetGroupMinMax(e.Axis(e.Meta.HiGrp), e.Axis(e.Meta.LoGrp), grpMin, grpMax)
+                    AxisRangeCalculator.SetAxisRange(e.Axis(e.Meta.HiGrp), e.Axis(e.Meta.LoGrp), grpMin, grpMax)
 
                     'Set Data
-                    AxisRangeCalculator.SetGroupMinMax(e.Axis(e.Meta.LoNum), e.Axis(e.Meta.HiNum), numMin, numMax)
+                    AxisRangeCalculator.SetAxisRange(e.Axis(e.Meta.LoNum), e.Axis(e.Meta.HiNum), numMin, numMax)
 
                     ' The hull groups are set from the numeric axes after their range has been
                     ' fixed above.
@@ -545,8 +545,8 @@ Namespace Charting
                     End If
 
                     'Set the intercepts and slopes of both scales
-                    AxisGeometry.SetCoCircuits(e.Meta.Min(yIndex), e.Meta.Max(yIndex), MathHelper.QCShowNum(e.Meta.AxisLoc(e.Meta.LoGrp), 0.0), MathHelper.QCShowNum(e.Meta.AxisLoc(e.Meta.HiGrp), 0.0), e.Meta.Intercept(yIndex), e.Meta.Slope(yIndex))
-                    AxisGeometry.SetCoCircuits(e.Meta.Min(xIndex), e.Meta.Max(xIndex), MathHelper.QCShowNum(e.Meta.AxisLoc(e.Meta.LoNum), 0.0), MathHelper.QCShowNum(e.Meta.AxisLoc(e.Meta.HiNum), 0.0), e.Meta.Intercept(xIndex), e.Meta.Slope(xIndex))
+                    AxisGeometry.ComputeSlopeIntercept(e.Meta.Min(yIndex), e.Meta.Max(yIndex), MathHelper.QCShowNum(e.Meta.AxisLoc(e.Meta.LoGrp), 0.0), MathHelper.QCShowNum(e.Meta.AxisLoc(e.Meta.HiGrp), 0.0), e.Meta.Intercept(yIndex), e.Meta.Slope(yIndex))
+                    AxisGeometry.ComputeSlopeIntercept(e.Meta.Min(xIndex), e.Meta.Max(xIndex), MathHelper.QCShowNum(e.Meta.AxisLoc(e.Meta.LoNum), 0.0), MathHelper.QCShowNum(e.Meta.AxisLoc(e.Meta.HiNum), 0.0), e.Meta.Intercept(xIndex), e.Meta.Slope(xIndex))
 
                     ' The group axes take the xIndex slope and intercept, and the numeric axes
                     ' take the yIndex ones, matching the Min/Max pairs copied from those axes

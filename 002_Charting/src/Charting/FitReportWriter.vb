@@ -222,5 +222,40 @@ NotInheritable Partial Friend Class FitReportWriter
         d.Iteration = 0
     End Sub
 
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        Cells = Records
+        _panelForm = Frm
+        ' The fit record carries the settings read from the cells through the fit to the report.
+        Dim fit As CurveFit.CFitType
+        Dim residualFit As CurveFit.CFitType
+        Dim errorCode As Integer
+        InitLabels()
+        LoadSettings(fit)
+        ' A setting that failed its range check ends the run with its message in FormError.
+        If fit.FormError <> "" Then Exit Sub
+        LoadFitTransforms(fit)
+        InitializeFit(fit)
+        SetupFitParameters(fit)
+        InitializeFitArrays(fit)
+        BuildModelStrings(fit)
+        BuildModelString(fit)
+        ApplyBounds(fit)
+        RunSweep(fit)
+        RunMarquardtIterations(fit)
+        SetPlotTitles(fit)
+        StoreResults(fit)
+        ' The residual reports use the fit of the absolute transformed residuals, when it can be made.
+        CopyFitData(fit, residualFit, errorCode)
+        If errorCode = 0 Then
+            WriteNormalityTest(fit, residualFit)
+            WriteResidualReport(fit, residualFit)
+        End If
+    End Sub
 End Class
 End Namespace

@@ -32,16 +32,16 @@ Partial Module LineRenderer
 			.LineDefaultStyle3DFrmSampleText = SampleText
 		End With
 		With frm
-			.LineDefaultStyle3DLineDatax = LineData.Clone
-			.LineDefaultStyle3DLineAddEndsx = LineAddEnds.Clone
-			.LineDefaultStyle3DFillDatax = FillData.Clone
+			.Line = LineData.Clone
+			.LineAddEnds = LineAddEnds.Clone
+			.Color = FillData.Clone
 			.IsTitle = IsTitle
 			.TitleNo = TitleNumber
 		End With
 		frm.ShowDialog()
-		If Not frm.IsCancelled Then
-			LineData = frm.LineDefaultStyle3DLineDatax.Clone
-			LineAddEnds = frm.LineDefaultStyle3DLineAddEndsx.Clone
+		If Not frm.Cancelled Then
+			LineData = frm.Line.Clone
+			LineAddEnds = frm.LineAddEnds.Clone
 			PaintPreview(LineData, pssButDefaultStyle)
 		Else
 			LineData = SaveLineData.Clone
@@ -611,5 +611,82 @@ Partial Module LineRenderer
 		DrawStyledLine(5, LineData, box, linePen)
 		Return linePen
 	End Function
+
+	''' <summary>Draws the line from (px1, py1) to (px2, py2) in the current group's format of LineData.</summary>
+	Friend Sub DrawLine(ByVal Direction As Integer, ByVal px1 As Integer, ByVal py1 As Integer, ByVal px2 As Integer, ByVal py2 As Integer, ByVal LineData As LineGroupsStructure, ByRef g As System.Drawing.Graphics)
+		DrawSimpleLine(Direction, px1, py1, px2, py2, GetLineFormat(LineData), g)
+	End Sub
+
+	''' <summary>Fills a legend's box (left, right, top, bottom) with its fill at its transparency.</summary>
+	Friend Sub FillLegendArea(ByVal Transparency As Integer, ByVal Fill As FillStructure, ByVal left As Integer, ByVal right As Integer, ByVal top As Integer, ByVal bottom As Integer, ByRef g As System.Drawing.Graphics)
+		If right <= left Or bottom <= top Then Exit Sub
+		Fill.Bounds = New System.Drawing.RectangleF(left, top, right - left, bottom - top)
+		Dim legendBrush As System.Drawing.Brush = Nothing
+		ChartHelpers.CreateFillBrush(AxisRangeCalculator.TransparencyToAlpha(Transparency), 0, Fill, legendBrush)
+		g.FillRectangle(legendBrush, Fill.Bounds)
+		legendBrush.Dispose()
+	End Sub
+
+	''' <summary>Draws a legend's frame around its box (left, right, top, bottom) in the frame's line format.</summary>
+	Friend Sub DrawLegendFrame(ByVal Frame As LineGroupsStructure, ByVal left As Integer, ByVal right As Integer, ByVal top As Integer, ByVal bottom As Integer, ByRef g As System.Drawing.Graphics)
+		Dim corners(4) As System.Drawing.Point
+		corners(0) = New System.Drawing.Point(left, top)
+		corners(1) = New System.Drawing.Point(right, top)
+		corners(2) = New System.Drawing.Point(right, bottom)
+		corners(3) = New System.Drawing.Point(left, bottom)
+		corners(4) = corners(0)
+		Dim bounds As XYMinMaxType
+		bounds.XMin = left : bounds.XMax = right : bounds.YMin = top : bounds.YMax = bottom
+		DrawPolyline(0, GetLineFormat(Frame), 4, corners, bounds, g)
+	End Sub
+
+	''' <summary>DrawLegendFrame for a frame whose transparency the caller passes first (it is the frame's own).</summary>
+	Friend Sub DrawLegendFrame(ByVal Transparency As Integer, ByVal Frame As LineGroupsStructure, ByVal left As Integer, ByVal right As Integer, ByVal top As Integer, ByVal bottom As Integer, ByRef g As System.Drawing.Graphics)
+		DrawLegendFrame(Frame, left, right, top, bottom, g)
+	End Sub
+
+	''' <summary>
+	''' Sets a number format's decimals for values from low to high: enough to tell apart tenths of the range
+	''' (a range of 0.5 gives 2 decimals, a range of 20 gives none).
+	''' </summary>
+	Friend Sub SetAutoDecimals(ByVal low As Double, ByVal high As Double, ByRef format As NumberFormatStructure)
+		Dim span As Double = Math.Abs(high - low) / 10
+		If span <= 0 Then
+			format.NumDecimals = 0
+		Else
+			format.NumDecimals = Math.Max(0, CInt(-Math.Floor(Math.Log10(span))))
+		End If
+	End Sub
+
+	''' <summary>The line format of group groupIndex, its fill following the symbols (see the overload without a group).</summary>
+	Friend Function GetLineFormat(ByVal groupIndex As Integer, ByVal lineGroups As LineGroupsStructure, ByVal symbolSource As SymbolGroupsStructure) As LineStructure
+		lineGroups.Grp = groupIndex
+		Return GetLineFormat(lineGroups, symbolSource)
+	End Function
+
+	''' <summary>
+	''' Draws points(firstIndex) to points(lastIndex) in the current group's format of LineData, clipped to the
+	''' plot area, as a smooth curve (LineFormatSymbol 0) or as straight segments (1); other values draw nothing.
+	''' </summary>
+	Friend Sub LineGroupSegments(ByVal firstIndex As Integer, ByVal LineFormatSymbol As Integer, ByVal LineData As LineGroupsStructure, ByVal lastIndex As Integer, ByVal points() As System.Drawing.Point, ByVal Bounds As XYMinMaxType, ByVal MetaType As MetaType, ByRef g As System.Drawing.Graphics)
+		If lastIndex - firstIndex < 1 Then Exit Sub
+		Dim path(lastIndex - firstIndex) As System.Drawing.Point
+		Array.Copy(points, firstIndex, path, 0, lastIndex - firstIndex + 1)
+		Dim pieces As ContourSet
+		ClipPolygonToAxes(lastIndex - firstIndex, path, MetaType, pieces)
+		Dim linePen As System.Drawing.Pen = PolylinePen(GetLineFormat(LineData), Bounds)
+		g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+		For piece As Integer = 1 To pieces.ContourCount
+			If pieces.Contours(piece).PointCount > 1 Then
+				Select Case LineFormatSymbol
+					Case 0
+						g.DrawCurve(linePen, pieces.Contours(piece).PointsF)
+					Case 1
+						g.DrawLines(linePen, pieces.Contours(piece).PointsF)
+				End Select
+			End If
+		Next piece
+		linePen.Dispose()
+	End Sub
 End Module
 End Namespace
