@@ -161,10 +161,11 @@ Partial Module ButtonFactory
             CloseBlock()
         End Sub
 
-        ''' <summary>A panel inside the block: its controls start at the given left (and top, when given).</summary>
-        Sub BeginPanel(left As Integer, Optional top As Integer = 0)
-            Adjustment = left
-            If top <> 0 Then Position = top
+        ''' <summary>A panel inside the block: its controls start at the given left (the current one when
+        ''' none is given) and take the given width.</summary>
+        Sub BeginPanel(Optional left As Integer = 0, Optional width As Integer = 0)
+            If left <> 0 Then Adjustment = left
+            If width <> 0 Then DefaultSpacing = width
         End Sub
         Sub EndPanel()
             Adjustment = BlockLeft
