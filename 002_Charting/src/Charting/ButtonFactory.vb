@@ -78,7 +78,7 @@ Partial Module ButtonFactory
                                     FileHelpers.ReadDataFileVariant(symbolFile, text)
                                     .Values(0) = SymbolFileCodec.Decompress(text)
                                 Case 101  'expression
-                                    ReportSettings.Layouts(layoutIndex).ClearedState = New ButtonFactory.ClearedValue
+                                    ReportSettings.Panels(layoutIndex).Grid = New ButtonFactory.ClearedValue
                                     FileHelpers.ReadDataFileVariant(symbolFile, text)
                                     .Values(0) = SymbolFileCodec.Decompress(text)
                                 Case 102   'template line
