@@ -1,0 +1,46 @@
+using Extreme.Collections;
+using Extreme.Mathematics;
+using Extreme.Mathematics.Generic;
+using Extreme.Mathematics.Generic.LinearAlgebra;
+using Extreme.Mathematics.Generic.LinearAlgebra.Implementation;
+using Xunit;
+
+namespace Extreme.Tests
+{
+    public class GenericLinearAlgebraTests
+    {
+        [Fact]
+        public void GenericBlasMultipliesByTheTransposeAndSolvesATriangle()
+        {
+            var blas = new GenericBlas<double>();
+            // A = [1 2 3; 4 5 6] by columns; y := 2 Aᵀ [1 1] + y = 2 [5 7 9] + [1 1 1].
+            var a = new Array2D<double>(new double[] { 1, 4, 2, 5, 3, 6 }, 0, 2);
+            var y = new double[] { 1, 1, 1 };
+            blas.MultiplyAndAddInPlace(TransposeOperation.Transpose, 2, 3, 2.0, a,
+                new ArraySlice<double>(new double[] { 1, 1 }), 1.0, new ArraySlice<double>(y));
+            Assert.Equal(new double[] { 11, 15, 19 }, y);
+
+            // U = [2 1; 0 4], U x = [4 8]: x1 = 2, x0 = (4 - 2) / 2 = 1.
+            var u = new Array2D<double>(new double[] { 2, 0, 1, 4 }, 0, 2);
+            var x = new double[] { 4, 8 };
+            blas.TriangularSolveInPlace(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, 2, u, new ArraySlice<double>(x));
+            Assert.Equal(new double[] { 1, 2 }, x);
+        }
+
+        [Fact]
+        public void SparseLUSolvesWithARowInterchange()
+        {
+            // [1 2 0; 3 4 0; 0 0 2] x = [5 11 4] has x = [1 2 2]; column 0 pivots on row 1.
+            var a = Matrix<double>.CreateSparse(3, 3,
+                new[] { 0, 1, 0, 1, 2 }, new[] { 0, 0, 1, 1, 2 }, new double[] { 1, 3, 2, 4, 2 });
+            var lu = new SparseLUDecomposition<double>(a, false);
+            lu.PivotingStrategy = SparseColumnOrdering.Natural;
+            var b = Vector<double>.CreateSparse(3);
+            b[0] = 5; b[1] = 11; b[2] = 4;
+            var x = lu.SolveSparse(b);
+            Assert.Equal(1.0, x[0], 12);
+            Assert.Equal(2.0, x[1], 12);
+            Assert.Equal(2.0, x[2], 12);
+        }
+    }
+}
