@@ -10,20 +10,20 @@ Namespace Charting
             ' and the style Select below then draws nothing.
             Select Case fitType
                 Case 28
-                    intercept = regData.LinRegIntercept
-                    slope = regData.LinRegSlope
+                    intercept = regData.Intercept
+                    slope = regData.Slope
                 Case 31
-                    intercept = regData.LinRegXYIntercept
-                    slope = regData.LinRegXYSlope
+                    intercept = regData.InverseIntercept
+                    slope = regData.InverseSlope
                 Case 32
-                    intercept = regData.OrthRegIntercept
-                    slope = regData.OrthRegSlope
+                    intercept = regData.OrthoIntercept
+                    slope = regData.OrthoSlope
                 Case 29
-                    intercept = regData.RobustMIntercept
-                    slope = regData.RobustMSlope
+                    intercept = regData.InterceptRobustM
+                    slope = regData.SlopeRobustM
                 Case 30
-                    intercept = regData.QuantileIntercept
-                    slope = regData.QuantileSlope
+                    intercept = regData.InterceptRobustQ
+                    slope = regData.SlopeRobustQ
                 Case 52
                     intercept = regData.DemingIntercept
                     slope = regData.DemingSlope
@@ -90,17 +90,17 @@ Namespace Charting
             ' Select above.
             Select Case fitType
                 Case 52
-                    DrawStyledLine(BRAVATRO.Enums._LineDirection.Diagonal, x1Pixel, y1Pixel, x2Pixel, y2Pixel, groupIndex, plot.DemingRegLine.Line, plot.Symbols, gr)
+                    DrawPlotLine(BRAVATRO.Enums._LineDirection.Diagonal, x1Pixel, y1Pixel, x2Pixel, y2Pixel, groupIndex, plot.DemingRegLine.Line, plot.Symbols, gr)
                 Case 28
-                    DrawStyledLine(BRAVATRO.Enums._LineDirection.Diagonal, x1Pixel, y1Pixel, x2Pixel, y2Pixel, groupIndex, plot.RegLine.Line, plot.Symbols, gr)
+                    DrawPlotLine(BRAVATRO.Enums._LineDirection.Diagonal, x1Pixel, y1Pixel, x2Pixel, y2Pixel, groupIndex, plot.RegLine.Line, plot.Symbols, gr)
                 Case 31
-                    DrawStyledLine(BRAVATRO.Enums._LineDirection.Diagonal, x1Pixel, y1Pixel, x2Pixel, y2Pixel, groupIndex, plot.LinRegXY.Line, plot.Symbols, gr)
+                    DrawPlotLine(BRAVATRO.Enums._LineDirection.Diagonal, x1Pixel, y1Pixel, x2Pixel, y2Pixel, groupIndex, plot.LinRegXY.Line, plot.Symbols, gr)
                 Case 32
-                    DrawStyledLine(BRAVATRO.Enums._LineDirection.Diagonal, x1Pixel, y1Pixel, x2Pixel, y2Pixel, groupIndex, plot.OrthReg.Line, plot.Symbols, gr)
+                    DrawPlotLine(BRAVATRO.Enums._LineDirection.Diagonal, x1Pixel, y1Pixel, x2Pixel, y2Pixel, groupIndex, plot.OrthReg.Line, plot.Symbols, gr)
                 Case 29
-                    DrawStyledLine(BRAVATRO.Enums._LineDirection.Diagonal, x1Pixel, y1Pixel, x2Pixel, y2Pixel, groupIndex, plot.RobRegM.Line, plot.Symbols, gr)
+                    DrawPlotLine(BRAVATRO.Enums._LineDirection.Diagonal, x1Pixel, y1Pixel, x2Pixel, y2Pixel, groupIndex, plot.RobRegM.Line, plot.Symbols, gr)
                 Case 30
-                    DrawStyledLine(BRAVATRO.Enums._LineDirection.Diagonal, x1Pixel, y1Pixel, x2Pixel, y2Pixel, groupIndex, plot.RobRegQ.Line, plot.Symbols, gr)
+                    DrawPlotLine(BRAVATRO.Enums._LineDirection.Diagonal, x1Pixel, y1Pixel, x2Pixel, y2Pixel, groupIndex, plot.RobRegQ.Line, plot.Symbols, gr)
             End Select
         End Sub
 

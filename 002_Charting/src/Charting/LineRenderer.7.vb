@@ -31,7 +31,7 @@ Partial Module LineRenderer
             ' The edit must be written back before the preview is drawn, so the button image shows
             ' the new symbol.
             symbolGroups.Group(symbolGroups.Grp) = symbolForm._symbolSettings.Clone
-            ScaleConverter.DrawSymbolImage(3, GetPreviewSymbol(symbolGroups), symbolButton.Image)
+            AxisRangeCalculator.DrawSymbolImage(3, GetCurrentSymbol(symbolGroups), symbolButton.Image)
         Else
             symbolGroups = originalGroups.Clone
         End If
@@ -59,7 +59,7 @@ Partial Module LineRenderer
         ' The DialogResult is ignored here as well; _loadingFlag alone decides commit or restore.
         If symbolForm._loadingFlag = False Then
             symbolGroups.Group(symbolGroups.Grp) = symbolForm._symbolSettings.Clone
-            ScaleConverter.DrawSymbolImage(3, GetPreviewSymbol(symbolGroups), symbolButton.Image)
+            AxisRangeCalculator.DrawSymbolImage(3, GetCurrentSymbol(symbolGroups), symbolButton.Image)
         Else
             symbolGroups = originalGroups.Clone
         End If
@@ -192,6 +192,15 @@ Partial Module LineRenderer
 
     End Function
 
+    ''' <summary>
+    ''' The group whose format group number grp takes: groups 1 to numGroups in turn (group numGroups + 1 takes
+    ''' group 1's format); 0, the base format, and numbers with no groups stay as they are.
+    ''' </summary>
+    Friend Function GetGroupIndex(ByVal grp As Integer, ByVal numGroups As Integer) As Integer
+        If grp < 1 Or numGroups < 1 Then Return grp
+        Return ((grp - 1) Mod numGroups) + 1
+    End Function
+
     Friend Function GetCurrentSymbol(ByVal symbolGroups As SymbolGroupsStructure) As SymbolStructure
 
         Dim groupIndex As Integer = GetGroupIndex(symbolGroups.Grp, symbolGroups.NumGroups)
@@ -207,6 +216,12 @@ Partial Module LineRenderer
         symbol.Text = symbolGroups.Group(groupIndex).Text
         Return symbol
 
+    End Function
+
+    ''' <summary>The symbol of group groupIndex of the symbol groups (see the overload without a group).</summary>
+    Friend Function GetCurrentSymbol(ByVal groupIndex As Integer, ByVal symbolGroups As SymbolGroupsStructure) As SymbolStructure
+        symbolGroups.Grp = groupIndex
+        Return GetCurrentSymbol(symbolGroups)
     End Function
 
     Friend Function ToFillGroups(ByVal symbolGroups As SymbolGroupsStructure) As FillGroupsStructure
