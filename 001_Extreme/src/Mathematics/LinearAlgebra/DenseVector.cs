@@ -65,6 +65,14 @@ namespace Extreme.Mathematics.LinearAlgebra
         }
 
         /// <summary>
+        /// A vector over the array itself (the array is not copied).
+        /// </summary>
+        public static implicit operator DenseVector(double[] values)
+        {
+            return Vector.Create(values, true);
+        }
+
+        /// <summary>
         /// The elements as a slice of the storage array.
         /// </summary>
         public ArraySlice<double> Storage
