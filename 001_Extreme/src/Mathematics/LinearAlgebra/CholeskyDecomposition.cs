@@ -70,7 +70,7 @@ namespace Extreme.Mathematics.LinearAlgebra {
 
             // Copy the result into a triangular matrix
             LowerTriangularFactor = TriangularMatrix.ExtractLowerTriangle(work.AsDenseMatrix());
-            UpperTriangularFactor = LowerTriangularFactor.Transpose();
+            UpperTriangularFactor = lowerFactor.Transpose();
             // The dense path does no reordering, so the identity permutation lets Solve treat
             // dense and sparse factors the same way.
             Permutation = new Permutation(BaseMatrix.RowCount);

@@ -69,7 +69,7 @@ public abstract class ComplexCholeskyDecomposition : ComplexDecomposition
 		this.LowerTriangularFactor =
 			ComplexTriangularMatrix.ExtractLowerTriangle(decomposedMatrix.AsDenseMatrix());
 		// A plain transpose, with no conjugation.
-		this.UpperTriangularFactor = this.LowerTriangularFactor.Transpose();
+		this.UpperTriangularFactor = this.lowerTriangularFactor.Transpose();
 		// Cholesky does no pivoting, so the permutation is the identity.
 		this.Permutation = new Permutation(this.BaseMatrix.RowCount);
 
