@@ -376,5 +376,32 @@ Partial Public NotInheritable Class ARIMA11
             Next
         End If
     End Sub
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold:
+    ''' set-up first, then the computation, then the report and the plots.
+    ''' </summary>
+    Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        ReportSections = Records
+        OwnerPanel = Frm
+        InitializeStrings()
+        InitializeSeries()
+        EstimateTrend()
+        ApplyDifferencing()
+        ComputeAutocorrelations()
+        WriteAcfReport()
+        FitModel()
+        EstimateModel()
+        WriteReportHeader()
+        WriteReport()
+        WriteMatrixTable()
+        WriteCoefficientRows()
+        WriteFirstSection()
+        WriteSecondSection()
+        WriteResidualReport()
+        BuildPlotData()
+        BuildResidualPlot()
+    End Sub
 End Class
 End Namespace

@@ -58,9 +58,9 @@ Partial Module LineRenderer
         frmFillFormat.ShowTransparency = showTransparency
         frmFillFormat.FormType = formType
         Dim DR As DialogResult = frmFillFormat.ShowDialog()
-        ' The Cancel property decides the outcome, not DR. On accept, the result is read back from
+        ' The Cancelled flag decides the outcome, not DR. On accept, the result is read back from
         ' InitialGroups, which the dialog edits in place.
-        If frmFillFormat.Cancel = False Then
+        If frmFillFormat.Cancelled = False Then
             fillGroups = frmFillFormat.InitialGroups.Clone
         Else
             fillGroups = holdfillgrp.Clone
@@ -89,7 +89,7 @@ Partial Module LineRenderer
         frmFillFormat.AllowMultiple = True
         frmFillFormat.FormType = formType
         Dim DR As DialogResult = frmFillFormat.ShowDialog()
-        If frmFillFormat.Cancel = False Then
+        If frmFillFormat.Cancelled = False Then
             fillGroups = frmFillFormat.InitialGroups.Clone
         Else
             fillGroups = fillgrp.Clone
@@ -221,7 +221,7 @@ Partial Module LineRenderer
         frmFillColor.FormType = formType
         Dim DR As DialogResult = frmFillColor.ShowDialog()
         ' The button preview is redrawn only when the fill was accepted.
-        If frmFillColor.Cancel = False Then
+        If frmFillColor.Cancelled = False Then
             fill = frmFillColor.Fill.Clone
             ChartHelpers.ApplyFillStyle(1, 0, targetButton, fill)
         Else
@@ -237,7 +237,7 @@ Partial Module LineRenderer
         Dim wgrp As Integer
 
         ' wgrp selects the per-group entry used whenever a source is Multiple.
-        wgrp = GetGroupIndex(fillGroups.Grp, fillGroups.NumGroups())
+        wgrp = GetGroupIndex(fillGroups.Grp, fillGroups.NumGroups)
         ' Group takes the entry at ReportSettings.GroupTypeCount for everything but Fill, then
         ' takes Fill from the line settings. SingleBase uses entry 0, and Multiple uses entry
         ' wgrp. Any other source returns the default value.
@@ -261,7 +261,7 @@ Partial Module LineRenderer
 
         Dim wgrp As Integer
 
-        wgrp = GetGroupIndex(fillGroups.Grp, fillGroups.NumGroups())
+        wgrp = GetGroupIndex(fillGroups.Grp, fillGroups.NumGroups)
         Select Case fillGroups.FormatSource
             Case _ObjectFormatSource.Group
                 GetFillFormat = fillGroups.Group(ReportSettings.GroupTypeCount).Clone
@@ -291,7 +291,7 @@ Partial Module LineRenderer
 
         Dim wgrp As Integer
 
-        wgrp = GetGroupIndex(fillGroups.Grp, fillGroups.NumGroups())
+        wgrp = GetGroupIndex(fillGroups.Grp, fillGroups.NumGroups)
         Select Case fillGroups.FormatSource
             Case _ObjectFormatSource.Group
                 GetFillFormat = fillGroups.Group(ReportSettings.GroupTypeCount).Clone
@@ -328,7 +328,7 @@ Partial Module LineRenderer
 
         Dim wgrp As Integer
 
-        wgrp = GetGroupIndex(fillGroups.Grp, fillGroups.NumGroups())
+        wgrp = GetGroupIndex(fillGroups.Grp, fillGroups.NumGroups)
         Select Case fillGroups.FormatSource
             Case _ObjectFormatSource.Group
                 GetFillFormat = fillGroups.Group(ReportSettings.GroupTypeCount).Clone
@@ -358,7 +358,7 @@ Partial Module LineRenderer
 
         Dim wgrp As Integer
 
-        wgrp = GetGroupIndex(fillGroups.Grp, fillGroups.NumGroups())
+        wgrp = GetGroupIndex(fillGroups.Grp, fillGroups.NumGroups)
         Select Case fillGroups.FormatSource
             Case _ObjectFormatSource.Group
                 GetFillFormat = fillGroups.Group(ReportSettings.GroupTypeCount).Clone
