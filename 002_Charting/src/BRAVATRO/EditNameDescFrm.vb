@@ -35,7 +35,7 @@ Public NotInheritable Class EditNameDescFrm
 
         ' The name box starts after the wider label plus a margin, so both boxes line up; at
         ' design sizes 8 + 76 + 5 = 89.
-        TB_Name.Left = Label_Name.Left + MathHelper.Max(Label_Name.Width, Label_Description.Width) + TB_Name.Margin.Right
+        TB_Name.Left = CInt(Label_Name.Left + MathHelper.Max(Label_Name.Width, Label_Description.Width) + TB_Name.Margin.Right)
         If ReportSettings.PlatformFlags.IsMac Then
             TB_Name.Left += DpiScaler.ScaleByDpi(15)
         End If
