@@ -26,7 +26,7 @@ Partial Public Class TransformEditFrm
 
         Dim I As Integer = 3
         Dim DResult As System.Windows.Forms.DialogResult
-        AppHelpers.PositionForm(CType(I, AppHelpers.FormPosition), AppContext.ChartFormFactory.ActiveGridForm, Me)
+        AppHelpers.PositionForm(CType(I, AppHelpers.FormPosition), AppContext.ChartFormFactory.ActiveForm(), Me)
 
         Me.Index = Index
 
@@ -692,7 +692,7 @@ Partial Public Class TransformEditFrm
         ' edits leaves no empty undo step.
         If ChangeFlag Then
             Dim VIChange As New CellRangeUndoAction(ImportSettings.VariableField.Header2, Me.Index, Vx)
-            AppContext.ChartFormFactory.ActiveGridForm.ActiveSheetView.UndoManager.PerformUndoAction(VIChange)
+            AppContext.ChartFormFactory.ActiveForm().ActiveSheetView.UndoManager.PerformUndoAction(VIChange)
         End If
     End Sub
 End Class

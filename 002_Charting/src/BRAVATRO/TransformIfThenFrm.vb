@@ -500,7 +500,7 @@ Public NotInheritable Class TransformIfThenFrm
             .ColumnSplitBoxPolicy = FarPoint.Win.Spread.SplitBoxPolicy.Never
             .RowSplitBoxPolicy = FarPoint.Win.Spread.SplitBoxPolicy.Never
             .SuspendAnimations = True
-            .Skin = Charting.AppContext.ChartFormFactory.MainForm().MainSpread().Skin
+            .Skin = Charting.AppContext.ChartFormFactory.GetMainForm().MainSpread().Skin
         End With
 
         With FpSpread1_Sheet1
@@ -512,8 +512,8 @@ Public NotInheritable Class TransformIfThenFrm
             .ColumnHeader.Rows(0).Height = DpiScaler.ScaleHeight(25)
             .ColumnHeader.Rows(0).Font = New Font(FpSpread1.Font, FontStyle.Bold)
             .DefaultStyle.VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
-            .ColumnHeader.DefaultStyle.Renderer = Charting.AppContext.ChartFormFactory.MainForm().ECRHR2
-            .RowHeader.DefaultStyle.Renderer = Charting.AppContext.ChartFormFactory.MainForm().ECRHR2
+            .ColumnHeader.DefaultStyle.Renderer = Charting.AppContext.ChartFormFactory.GetMainForm().ECRHR2
+            .RowHeader.DefaultStyle.Renderer = Charting.AppContext.ChartFormFactory.GetMainForm().ECRHR2
             .ColumnHeader.DefaultStyle.HorizontalAlignment = _
                 FarPoint.Win.Spread.CellHorizontalAlignment.Left
             .SelectionPolicy = FarPoint.Win.Spread.Model.SelectionPolicy.MultiRange
@@ -547,13 +547,13 @@ Public NotInheritable Class TransformIfThenFrm
         Dim Var_Values(0) As Object
         Dim currentrow, valuerow As Integer
         Try
-            Dim Main_Rows As Integer = Charting.AppContext.ChartFormFactory.MainForm().MainSheet().NonEmptyRowCount
+            Dim Main_Rows As Integer = Charting.AppContext.ChartFormFactory.GetMainForm().MainSheet().NonEmptyRowCount
             Last_Row = ExportHelpers.FindLastFilledRow(Var_Column, Main_Rows)
             ReDim Var_Values(Last_Row)
             Value_Count = Last_Row
             For currentrow = 1 To Last_Row
                 Var_Values(currentrow) = ExportHelpers.GetCellValue( _
-                        Charting.AppContext.ChartFormFactory.MainForm().MainSheet(), currentrow, Var_Column)
+                        Charting.AppContext.ChartFormFactory.GetMainForm().MainSheet(), currentrow, Var_Column)
             Next currentrow
 
             ' Sorting puts equal values next to each other, so comparing each value with the one
@@ -698,7 +698,7 @@ Public NotInheritable Class TransformIfThenFrm
                      ImportSettings.VariableField.Header2, _
                      VariableIndex, _
                      NewVarInfo)
-            Dim temp_flag = Charting.AppContext.ChartFormFactory.MainForm().MainSpread() _
+            Dim temp_flag = Charting.AppContext.ChartFormFactory.GetMainForm().MainSpread() _
                                        .UndoManager.PerformUndoAction _
                                        (CType(Undo_Trans_Action, _
                                               FarPoint.Win.Spread.UndoRedo.UndoAction))

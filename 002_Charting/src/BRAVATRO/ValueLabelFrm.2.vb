@@ -68,8 +68,8 @@ Partial Public NotInheritable Class ValueLabelFrm
 
             .DefaultStyle.VerticalAlignment = CellVerticalAlignment.Center
 
-            .ColumnHeader.DefaultStyle.Renderer = Charting.AppContext.ChartFormFactory.MainForm.ECRHR2
-            .RowHeader.DefaultStyle.Renderer = Charting.AppContext.ChartFormFactory.MainForm.ECRHR2
+            .ColumnHeader.DefaultStyle.Renderer = Charting.AppContext.ChartFormFactory.GetMainForm().ECRHR2
+            .RowHeader.DefaultStyle.Renderer = Charting.AppContext.ChartFormFactory.GetMainForm().ECRHR2
 
             .ColumnHeader.DefaultStyle.HorizontalAlignment = CellHorizontalAlignment.Left
             .SelectionPolicy = FarPoint.Win.Spread.Model.SelectionPolicy.MultiRange
@@ -78,7 +78,7 @@ Partial Public NotInheritable Class ValueLabelFrm
             ' With formulas and auto calculation off, cell contents are kept as entered values.
             .AutoCalculation = False
             .AutoUpdateNotes = False
-            .DefaultStyle.CellType = Charting.AppContext.ChartFormFactory.MainForm.SpreadCellType
+            .DefaultStyle.CellType = Charting.AppContext.ChartFormFactory.GetMainForm().SpreadCellType
         End With
         ExportHelpers.ConfigureKeyBindings(Me.FpSpread1, False)
 		
@@ -97,7 +97,7 @@ Partial Public NotInheritable Class ValueLabelFrm
         End If
         ' The skin is applied before ConfigureSpread, so the renderers and styles set there are
         ' not replaced by it.
-        FpSpread1.Skin = Charting.AppContext.ChartFormFactory.MainForm.ActiveSpread().Skin
+        FpSpread1.Skin = Charting.AppContext.ChartFormFactory.GetMainForm().ActiveSpread().Skin
         ConfigureSpread()
     End Sub
 
@@ -188,8 +188,8 @@ Partial Public NotInheritable Class ValueLabelFrm
                     NewLabel = BuildValueLabelString()
 
                 Case ImportSettings.LabelSource.ListColumn
-                    If Charting.AppContext.ChartFormFactory.MainForm.VarList2.VarCount >= 1 And Me.ListBox1.SelectedIndex >= 1 Then
-                        NewLabel = StringTable2.GetText(175446) & Charting.AppContext.ChartFormFactory.MainForm.VarList2.Vars(Me.ListBox1.SelectedIndex).Name & StringTable2.GetText(36886)
+                    If Charting.AppContext.ChartFormFactory.GetMainForm().VarList2.VarCount >= 1 And Me.ListBox1.SelectedIndex >= 1 Then
+                        NewLabel = StringTable2.GetText(175446) & Charting.AppContext.ChartFormFactory.GetMainForm().VarList2.Vars(Me.ListBox1.SelectedIndex).Name & StringTable2.GetText(36886)
                     Else
                         ' An empty label removes any value label from the column.
                         NewLabel = ""
@@ -216,7 +216,7 @@ Partial Public NotInheritable Class ValueLabelFrm
             ' first so that the action carries the new value.
             If NewLabel <> _varInfo.ValueLabel Then
                 _varInfo.ValueLabel = NewLabel
-                RetVal = Charting.AppContext.ChartFormFactory.MainForm.ActiveSpread().UndoManager.PerformUndoAction(New Charting.CellRangeUndoAction(ImportSettings.VariableField.Row2, _currentIndex, _varInfo))
+                RetVal = Charting.AppContext.ChartFormFactory.GetMainForm().ActiveSpread().UndoManager.PerformUndoAction(New Charting.CellRangeUndoAction(ImportSettings.VariableField.Row2, _currentIndex, _varInfo))
             End If
 
         ElseIf _formMode = 1 Then
@@ -241,8 +241,8 @@ Partial Public NotInheritable Class ValueLabelFrm
                     _inputKind = ImportSettings.LabelSource.ListColumn
                     ' Index 0 of ListBox1 is never used as a source column. The same index is used
                     ' directly into VarList2.Vars.
-                    If Charting.AppContext.ChartFormFactory.MainForm.VarList2.VarCount >= 1 And Me.ListBox1.SelectedIndex >= 1 Then
-                        FillSpreadFromList(Charting.AppContext.ChartFormFactory.MainForm.VarList2.Vars(Me.ListBox1.SelectedIndex))
+                    If Charting.AppContext.ChartFormFactory.GetMainForm().VarList2.VarCount >= 1 And Me.ListBox1.SelectedIndex >= 1 Then
+                        FillSpreadFromList(Charting.AppContext.ChartFormFactory.GetMainForm().VarList2.Vars(Me.ListBox1.SelectedIndex))
                         Label13.Text = StringTable2.GetText(275789) & FormatHelpers.StripQuotes(CStr(Me.ListBox1.SelectedItem), False) & StringTable2.GetText(318739)
                     Else
                         Label13.Text = StringTable2.GetText(317775)

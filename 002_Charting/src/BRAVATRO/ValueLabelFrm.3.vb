@@ -54,7 +54,7 @@ Partial Public NotInheritable Class ValueLabelFrm
 
 
     Private Sub AddLabelClick(sender As System.Object, e As System.EventArgs)
-        Dim GrdF As GridForm = AppContext.ChartFormFactory.CurrentGrid()
+        Dim GrdF As GridForm = AppContext.ChartFormFactory.ActiveForm()
         Dim name As String = LabelHelpers.NewLabelName()
         If EditNameDescFrm.DoEdit(name, StringTable2.GetText(319331), StringTable2.GetText(319352), Me) = System.Windows.Forms.DialogResult.OK Then
             If Not LabelHelpers.LabelNameExists(0, name) Then
@@ -72,7 +72,7 @@ Partial Public NotInheritable Class ValueLabelFrm
 
 
     Private Sub DeleteLabelClick(sender As System.Object, e As System.EventArgs)
-        Dim GrdF As GridForm = AppContext.ChartFormFactory.CurrentGrid()
+        Dim GrdF As GridForm = AppContext.ChartFormFactory.ActiveForm()
         Dim MyResponse As System.Windows.Forms.DialogResult
         Dim Pos As Integer = LabelListBox.SelectedIndex + _arrayBase
         Dim count As Integer
@@ -138,7 +138,7 @@ Partial Public NotInheritable Class ValueLabelFrm
 
 
     Private Sub DuplicateLabelClick(sender As System.Object, e As System.EventArgs)
-        Dim GrdF As GridForm = AppContext.ChartFormFactory.CurrentGrid()
+        Dim GrdF As GridForm = AppContext.ChartFormFactory.ActiveForm()
         Dim name As String
         Dim J As Integer = 1
         Dim Pos As Integer = LabelListBox.SelectedIndex + _arrayBase
@@ -163,7 +163,7 @@ Partial Public NotInheritable Class ValueLabelFrm
     Private Sub EditLabelClick(sender As System.Object, e As System.EventArgs)
         Dim Pos As Integer = LabelListBox.SelectedIndex + _arrayBase
         Dim MyResponse As System.Windows.Forms.DialogResult
-        With AppContext.ChartFormFactory.CurrentGrid().WorkbookState.Labels(Pos)
+        With AppContext.ChartFormFactory.ActiveForm().WorkbookState.Labels(Pos)
             Dim Name As String = .Name
             Dim Proceed = True
             Dim count As Integer
@@ -210,7 +210,7 @@ Partial Public NotInheritable Class ValueLabelFrm
                         If Not LabelHelpers.LabelNameExists(Pos, Name) Then
                             .Name = Name
                             LabelListBox.Items(Pos - _arrayBase) = .Name
-                            AppContext.ChartFormFactory.CurrentGrid().WorkbookState.Modified = True
+                            AppContext.ChartFormFactory.ActiveForm().WorkbookState.Modified = True
                             Exit Do
                         End If
 
@@ -226,7 +226,7 @@ Partial Public NotInheritable Class ValueLabelFrm
 
 
     Private Sub InsertLabelClick(sender As System.Object, e As System.EventArgs)
-        Dim GrdF As GridForm = AppContext.ChartFormFactory.CurrentGrid()
+        Dim GrdF As GridForm = AppContext.ChartFormFactory.ActiveForm()
         Dim name As String = LabelHelpers.NewLabelName()
         If EditNameDescFrm.DoEdit(name, StringTable2.GetText(319331), StringTable2.GetText(319352), Me) = System.Windows.Forms.DialogResult.OK Then
 
@@ -253,7 +253,7 @@ Partial Public NotInheritable Class ValueLabelFrm
         ' in the sheet. With _arrayBase = 1, SelectedIndex 0 shows Labels(1), and SelectedIndex -1
         ' (no selection) maps to 0 and clears the sheet instead.
         If LabelListBox.SelectedIndex >= 1 - _arrayBase Then
-            Call ShowLabelListInSheet(AppContext.ChartFormFactory.CurrentGrid().WorkbookState.Labels(LabelListBox.SelectedIndex + _arrayBase))
+            Call ShowLabelListInSheet(AppContext.ChartFormFactory.ActiveForm().WorkbookState.Labels(LabelListBox.SelectedIndex + _arrayBase))
             LabelName.Text = StringTable2.GetText(275789) & FormatHelpers.AddQuotes(CStr(LabelListBox.SelectedItem), False) & StringTable2.GetText(318739)
         Else
 

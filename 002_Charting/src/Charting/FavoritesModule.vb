@@ -6,7 +6,7 @@ Partial Module FavoritesModule
 
 	Sub RefreshFavorites()
 
-		UpdateFrame(LoadStep.Refresh, AppContext.ChartFormFactory.GridWindow, False)
+		UpdateFrame(LoadStep.Refresh, AppContext.ChartFormFactory.GetMainForm(), False)
 
 		If (Not AppContext.ChartFormFactory.ActivePass Is Nothing) Then
 			UpdateFrame(LoadStep.Refresh, AppContext.ChartFormFactory.PassWindow, False)
@@ -80,7 +80,7 @@ Partial Module FavoritesModule
 
 		ReportSettings.RecentItems(1) = d
 
-		UpdateFrame(LoadStep.Reorder, AppContext.ChartFormFactory.GridWindow, False)
+		UpdateFrame(LoadStep.Reorder, AppContext.ChartFormFactory.GetMainForm(), False)
 
 		If (Not AppContext.ChartFormFactory.ActivePass Is Nothing) Then
 			UpdateFrame(LoadStep.Reorder, AppContext.ChartFormFactory.PassWindow, False)
@@ -129,7 +129,7 @@ Partial Module FavoritesModule
 		Next d
 		ReportSettings.ActiveEntries(0) = b
 
-		UpdateFrame(LoadStep.Reset, AppContext.ChartFormFactory.GridWindow, False)
+		UpdateFrame(LoadStep.Reset, AppContext.ChartFormFactory.GetMainForm(), False)
 
 		If (Not AppContext.ChartFormFactory.ActivePass Is Nothing) Then
 			' The pass window is reset only when a pass exists and the window is active.
@@ -161,7 +161,7 @@ Partial Module FavoritesModule
 
 		Dim c, e As Integer
 
-		CloseFrame(AppContext.ChartFormFactory.GridWindow)
+		CloseFrame(AppContext.ChartFormFactory.GetMainForm())
 
 		If (Not AppContext.ChartFormFactory.ActivePass Is Nothing) Then
 			If (AppContext.ChartFormFactory.PassWindow.IsActive) Then
