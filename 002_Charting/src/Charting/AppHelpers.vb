@@ -883,10 +883,10 @@ Partial Module AppHelpers
         Next item
         list.Items.Clear()
         If sorted Then
-            Call FillListBox(list, sortedItems, 1, ReportSettings.SortColumnIndex)
+            Call LoadSortedValues(list, sortedItems, 1, ReportSettings.SortColumnIndex)
             ReportSettings.IsAscending = True
         Else
-            Call FillListBox(list, defaultItems, 1, ReportSettings.SortColumnIndex)
+            Call LoadSortedValues(list, defaultItems, 1, ReportSettings.SortColumnIndex)
             ReportSettings.IsAscending = False
         End If
         For Each selected In selection
