@@ -18,7 +18,7 @@ Partial Public NotInheritable Class GettingStartedFrm
 #Region " Activated "
 
 
-    Private Sub GettingStartedFrm_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub GettingStartedFrm_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Activated
 
         If FormIs3DOrMore = False Then
             Btn_GettingStartedVideo.Image = Charting.DpiScaler.ResizeImage(Btn_GettingStartedVideo.Image, 1.0R, True)

@@ -11,7 +11,7 @@ Public NotInheritable Class TransformIfThenFrm
     ''' Both cell types are set by the caller before the dialog is shown. SpreadProperties picks one
     ''' of them during Load, according to Recode_Transformation.
     ''' </summary>
-    Friend _defaultCellType As ImportSettings.VariableCellType
+    Friend _defaultCellType As ImportSettings.ValidationRules
     Friend _transformCellType As ImportSettings.ImportState
 
     ''' <summary>
