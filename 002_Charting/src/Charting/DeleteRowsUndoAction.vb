@@ -22,7 +22,7 @@ Partial Friend NotInheritable Class DeleteRowsUndoAction
     'UndoSaveState
     Protected Overrides Function SaveUndoState() As Boolean
         If Not bUndo Then
-            iDepth = ExportHelpers.GetDepth()
+            iDepth = ExportHelpers.GetLastDataRow()
             rngCurrentSelection = SpreadHelpers.GetSelectionRange(AppContext.ActiveForm.ActiveForm().DataSheet, 0)
             SpreadHelpers.NormalizeCellRange(AppContext.ActiveForm.ActiveForm().DataSheet, rngCurrentSelection, False)
             cUndoCell = AppContext.ActiveForm.ActiveForm().DataSheet.ActiveCell

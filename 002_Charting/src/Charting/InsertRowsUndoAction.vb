@@ -22,7 +22,7 @@ Partial Friend NotInheritable Class InsertRowsUndoAction
         ' The snapshot is taken only while bUndo is False. Otherwise the fields keep the state
         ' captured earlier.
         If Not bUndo Then
-            iDepth = ExportHelpers.GetDepth()
+            iDepth = ExportHelpers.GetLastDataRow()
             cUndoCell = AppContext.ActiveForm.ActiveForm().DataSheet.ActiveCell
             rngCurrentSelection = SpreadHelpers.GetSelectionRange(AppContext.ActiveForm.ActiveForm().DataSheet, 0)
             SpreadHelpers.NormalizeCellRange(AppContext.ActiveForm.ActiveForm().DataSheet, rngCurrentSelection, False)
