@@ -55,6 +55,11 @@ Partial Public Class InformationFrm
 
     End Function
 
+    ' The box's state is what ShowInfo hands back through OutputIndex.
+    Private Sub CheckBox_NoMoreMessage_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBox_NoMoreMessage.CheckedChanged
+        _isNoMoreMessageChecked = CheckBox_NoMoreMessage.Checked
+    End Sub
+
     Friend Sub ShowNoDataWarning(ByVal Style As Enums._GraphicsInitType, ByRef RefFrm As Form)
         If Charting.ReportSettings.DialogOutcome = 0 And Style = Enums._GraphicsInitType.PanelFrmNoData Then
             If Not Charting.ReportSettings.NoDataWarningShown Then
