@@ -41,7 +41,7 @@ Partial Module LegendLayout
                 Dim symbol As ChartStructures.SymbolStructure = LineRenderer.GetCurrentSymbol(groupId, symbolGroups)
                 If pass = 1 Then
                     ' Column breaks are only checked in pass 1.
-                    CheckNewColumn(columnEntry, legend.GLab(groupId).NewColumn, legend)
+                    StartNewColumn(columnEntry, legend.GLab(groupId).NewColumn, legend)
                 End If
                 If legend.GLab(groupId).CustomTitle = 1 Then
                     titleLine = CType(legend.GLab(groupId).Title.Clone, ChartStructures.TextLineStructure)
@@ -100,9 +100,9 @@ Partial Module LegendLayout
                 If legend.GLab(groupId).CustomLayout = 0 Then
                     ' Without a custom layout the base entry's layout is used. The vertical
                     ' alignment is cleared afterwards whatever the layout sets.
-                    ChartAxisHelpers.ApplyTextLayout(legend.GLab(0).TxT, textLine)
+                    ChartAxisHelpers.CopyTextLayout(legend.GLab(0).TxT, textLine)
                 Else
-                    ChartAxisHelpers.ApplyTextLayout(legend.GLab(groupId).TxT, textLine)
+                    ChartAxisHelpers.CopyTextLayout(legend.GLab(groupId).TxT, textLine)
                 End If
                 'clear vert align
                 textLine.VertAlign(textLine.LayType) = ChartStructures.LabelVerticalAlignmentConstants.cLabLayOptVertAlign0

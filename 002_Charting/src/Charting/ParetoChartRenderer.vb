@@ -120,8 +120,8 @@ Friend Module ParetoChartRenderer
                 canvas.SmoothingMode = SmoothingMode.AntiAlias
                 canvas.TextRenderingHint = CType(ReportSettings.TextRenderingMode, TextRenderingHint)
 
-                AxisRangeCalculator.PairAxes(chart.Axis(chart.Meta.HiGrp), chart.Axis(chart.Meta.LoNum))
-                AxisRangeCalculator.PairAxes(chart.Axis(chart.Meta.LoGrp), chart.Axis(chart.Meta.HiNum))
+                AxisRangeCalculator.LinkAxes(chart.Axis(chart.Meta.HiGrp), chart.Axis(chart.Meta.LoNum))
+                AxisRangeCalculator.LinkAxes(chart.Axis(chart.Meta.LoGrp), chart.Axis(chart.Meta.HiNum))
                 ChartAxisHelpers.InitAxis(chart.Meta.HiGrp, chart.Axis(chart.Meta.HiGrp))
                 ChartAxisHelpers.InitAxis(chart.Meta.LoGrp, chart.Axis(chart.Meta.LoGrp))
                 ChartAxisHelpers.InitAxis(chart.Meta.LoNum, chart.Axis(chart.Meta.LoNum))
@@ -381,8 +381,8 @@ Friend Module ParetoChartRenderer
 
                 chart.PD.LogScale(xIndex) = chart.Axis(chart.Meta.HiGrp).Scale
                 chart.PD.LogScale(yIndex) = chart.Axis(chart.Meta.LoNum).Scale
-                AxisRangeCalculator.SetDataRange(chart.Axis(chart.Meta.HiGrp), chart.Axis(chart.Meta.LoGrp), grpMin, grpMax)
-                AxisRangeCalculator.SetDataRange(chart.Axis(chart.Meta.LoNum), chart.Axis(chart.Meta.HiNum), numMin, numMax)
+                AxisRangeCalculator.SetAxisRange(chart.Axis(chart.Meta.HiGrp), chart.Axis(chart.Meta.LoGrp), grpMin, grpMax)
+                AxisRangeCalculator.SetAxisRange(chart.Axis(chart.Meta.LoNum), chart.Axis(chart.Meta.HiNum), numMin, numMax)
 
                 ' Every label built here is cleared at the end of the method; keep the two lists
                 ' matched.
@@ -462,10 +462,10 @@ Friend Module ParetoChartRenderer
                 ' locations.
                 Dim numLow As Double = chart.Meta.Min(yIndex)
                 Dim numHigh As Double = chart.Meta.Max(yIndex)
-                AxisGeometry.CalcInterceptSlope(numLow, numHigh, MathHelper.ToDoubleValue(chart.Meta.AxisLoc(chart.Meta.LoGrp), 0.0#), MathHelper.ToDoubleValue(chart.Meta.AxisLoc(chart.Meta.HiGrp), 0.0#), chart.Meta.Intercept(yIndex), chart.Meta.Slope(yIndex))
+                AxisGeometry.ComputeSlopeIntercept(numLow, numHigh, MathHelper.ToDoubleValue(chart.Meta.AxisLoc(chart.Meta.LoGrp), 0.0#), MathHelper.ToDoubleValue(chart.Meta.AxisLoc(chart.Meta.HiGrp), 0.0#), chart.Meta.Intercept(yIndex), chart.Meta.Slope(yIndex))
                 Dim grpLow As Double = chart.Meta.Min(xIndex)
                 Dim grpHigh As Double = chart.Meta.Max(xIndex)
-                AxisGeometry.CalcInterceptSlope(grpLow, grpHigh, MathHelper.ToDoubleValue(chart.Meta.AxisLoc(chart.Meta.LoNum), 0.0#), MathHelper.ToDoubleValue(chart.Meta.AxisLoc(chart.Meta.HiNum), 0.0#), chart.Meta.Intercept(xIndex), chart.Meta.Slope(xIndex))
+                AxisGeometry.ComputeSlopeIntercept(grpLow, grpHigh, MathHelper.ToDoubleValue(chart.Meta.AxisLoc(chart.Meta.LoNum), 0.0#), MathHelper.ToDoubleValue(chart.Meta.AxisLoc(chart.Meta.HiNum), 0.0#), chart.Meta.Intercept(xIndex), chart.Meta.Slope(xIndex))
                 chart.Axis(chart.Meta.LoGrp).Intercept = chart.Meta.Intercept(xIndex)
                 chart.Axis(chart.Meta.LoGrp).Slope = chart.Meta.Slope(xIndex)
                 chart.Axis(chart.Meta.HiGrp).Intercept = chart.Meta.Intercept(xIndex)
@@ -1125,7 +1125,7 @@ Friend Module ParetoChartRenderer
         work = CType(axis.Clone, ChartStructures.AxisParmsType)
         work.Ref.DataMax = maxValue
         work.Ref.DataMin = minValue
-        AxisRangeCalculator.SetDataRange(work, work, minValue, maxValue)
+        AxisRangeCalculator.SetAxisRange(work, work, minValue, maxValue)
         ChartHelpers.ComputeAxisScale(work)
         axisMax = work.Ref.Maximum
         niceMax = work.Ref.DataMaxNice
