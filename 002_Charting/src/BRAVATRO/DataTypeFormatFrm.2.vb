@@ -16,7 +16,7 @@ Partial Public NotInheritable Class DataTypeFormatFrm
 		btnSaveMethod.Image = DpiScaler.ResizeImage(btnSaveMethod.Image, 1.0, True)
 
 		' Placed after scaling, so the centering uses the final size.
-		AppHelpers.PositionForm(AppHelpers.FormPosition.CenterOnGrid, AppContext.ChartFormFactory.ActiveGrid, Me)
+		AppHelpers.PositionForm(AppHelpers.FormPosition.CenterOnGrid, AppContext.ChartFormFactory.ActiveForm(), Me)
 
 		_columnIndex = ExportHelpers.GetActiveIndex()
 		ExportHelpers.ReadVarInfoField(ImportSettings.VariableField.All, _columnIndex, _varInfo)

@@ -52,7 +52,7 @@ Namespace BRAVATRO
 
                 ' Going through the sheet's UndoManager applies the change and records it, so the
                 ' user can undo it.
-                Charting.AppContext.ChartFormFactory.MainFrm.pSheetView.UndoManager.PerformUndoAction(VarInfoChangeCommand)
+                Charting.AppContext.ChartFormFactory.GetMainForm().ActiveSpread().UndoManager.PerformUndoAction(VarInfoChangeCommand)
 
             End If 'VarInfoChanged
         End Sub

@@ -8,7 +8,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
 
     Friend Function EditFilter(ByVal Filter As FilterType, ByVal ColNum As Integer) As Boolean
 
-        AppHelpers.PositionForm(AppHelpers.FormPosition.CenterParent, AppContext.ChartFormFactory.GridForm, Me)
+        AppHelpers.PositionForm(AppHelpers.FormPosition.CenterParent, AppContext.ChartFormFactory.GetMainForm(), Me)
 
         ' A positive value is a column number, and the condition on that column is preselected. A
         ' value of -1 preselects the first free-expression condition instead.

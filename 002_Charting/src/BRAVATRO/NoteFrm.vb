@@ -39,6 +39,17 @@ Public Class NoteFrm
 
     End Sub
 
+    ''' <summary>
+    ''' Stores the edited note of the variable through the grid's undo manager, as the other
+    ''' variable-information dialogs do, so the change can be undone.
+    ''' </summary>
+    Private Sub SubmitVarInfoNote()
+        If VarInfo.Note <> TextBox_Note.Text Then
+            VarInfo.Note = TextBox_Note.Text
+            AppContext.ChartFormFactory.GetMainForm().ActiveSpread().UndoManager.PerformUndoAction(New CellRangeUndoAction(ImportSettings.VariableField.Label3, _varInfoIndex, VarInfo))
+        End If
+    End Sub
+
     Private Sub RefreshVarInfoNote()
 
         If _isEditingVarInfo Then

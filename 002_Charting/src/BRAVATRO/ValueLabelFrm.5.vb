@@ -55,7 +55,7 @@ Partial Public NotInheritable Class ValueLabelFrm
 				ExportHelpers.Get_VLC(File_Info, FileName, Reason)
 				' Reason set means Get_VLC failed, and the read-error message is shown.
 				If Not (Reason) Then
-					With AppContext.ChartFormFactory.GridForm
+					With AppContext.ChartFormFactory.GetMainForm()
 						If File_Info.LabelCount > 0 Then
 							For I = 1 To File_Info.LabelCount
 								' Reset for every label so each renamed label's counter starts

@@ -115,7 +115,7 @@ Partial Public NotInheritable Class ValueLabelFrm
         ' Windows Forms only keeps a location set before showing when StartPosition is Manual, so
         ' this must come before PositionForm.
         StartPosition = FormStartPosition.Manual
-        AppHelpers.PositionForm(3, Charting.AppContext.ChartFormFactory.GridForm, Me)
+        AppHelpers.PositionForm(3, Charting.AppContext.ChartFormFactory.GetMainForm(), Me)
 
         ' Needed before the variable record is read and before the titles, which show this index.
         _currentIndex = ExportHelpers.GetActiveIndex()
@@ -150,7 +150,7 @@ Partial Public NotInheritable Class ValueLabelFrm
             ListNamesBox.Items.Add(StringTable2.GetText(301294))
         End If
 
-        With Charting.AppContext.ChartFormFactory.GridForm
+        With Charting.AppContext.ChartFormFactory.GetMainForm()
             ' Saved lists are numbered from 1.
             For I = 1 To .WorkbookState.LabelCount
                 ListNamesBox.Items.Add(.WorkbookState.LabelLists(I).Name)
@@ -175,7 +175,7 @@ Partial Public NotInheritable Class ValueLabelFrm
                 ListRadio.Checked = True
 
             Case ImportSettings.LabelSource.ListColumn
-                With Charting.AppContext.ChartFormFactory.GridForm
+                With Charting.AppContext.ChartFormFactory.GetMainForm()
                     For J = 1 To .WorkbookState.LabelCount
                         ' Names match case-insensitively. If no name matches, the selection made
                         ' above stays and the grid is left unfilled.
@@ -277,7 +277,7 @@ Partial Public NotInheritable Class ValueLabelFrm
 
         Dim I As Integer
 
-        With Charting.AppContext.ChartFormFactory.GridForm
+        With Charting.AppContext.ChartFormFactory.GetMainForm()
             For I = 1 To .WorkbookState.LabelCount
                 ListNamesBox.Items.Add(.WorkbookState.LabelLists(I).Name)
             Next I
