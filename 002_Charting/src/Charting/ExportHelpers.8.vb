@@ -233,7 +233,7 @@ Partial Module ExportHelpers
 			If Not hasOr Then
 				' The row number from CInt is used as a Boolean, so any nonzero last filled row
 				' marks the column as multi-valued.
-				If CInt(FindLastFilledRow(AppContext.ActiveForm.ActiveForm().DataSheet(), column)) Then
+				If CInt(FindLastFilledRow(column, NonEmptyRowCount)) Then
 					hasOr = True
 				End If
 			End If
