@@ -42,36 +42,36 @@ Partial Public NotInheritable Class VarSelFrm
 
         If ReportSettings.PlatformFlags.IsHighDpi Then
             DpiScaler.ApplyScaling(Me, False)
-            iconControl1.Image = DpiScaler.ResizeImage(iconControl1.Image, 1, True)
-            iconControl2.Image = DpiScaler.ResizeImage(iconControl2.Image, 1, True)
-            iconControl3.Image = DpiScaler.ResizeImage(iconControl3.Image, 1, True)
-            iconControl4.Image = DpiScaler.ResizeImage(iconControl4.Image, 1, True)
-            iconControl5.Image = DpiScaler.ResizeImage(iconControl5.Image, 1, True)
-            iconControl6.Image = DpiScaler.ResizeImage(iconControl6.Image, 1, True)
-            iconControl7.Image = DpiScaler.ResizeImage(iconControl7.Image, 1, True)
-            iconControl8.Image = DpiScaler.ResizeImage(iconControl8.Image, 1, True)
-            iconControl9.Image = DpiScaler.ResizeImage(iconControl9.Image, 1, True)
-            iconControl10.Image = DpiScaler.ResizeImage(iconControl10.Image, 1, True)
+            SettingsToolStripMenuItem.Image = DpiScaler.ResizeImage(SettingsToolStripMenuItem.Image, 1, True)
+            SettingsToolStripMenuItem1.Image = DpiScaler.ResizeImage(SettingsToolStripMenuItem1.Image, 1, True)
+            SettingsToolStripMenuItem3.Image = DpiScaler.ResizeImage(SettingsToolStripMenuItem3.Image, 1, True)
+            MenuSelView.Image = DpiScaler.ResizeImage(MenuSelView.Image, 1, True)
+            MenuSel5.Image = DpiScaler.ResizeImage(MenuSel5.Image, 1, True)
+            MenuSel6.Image = DpiScaler.ResizeImage(MenuSel6.Image, 1, True)
+            DataVar_ZoomIn_ButtonNC.Image = DpiScaler.ResizeImage(DataVar_ZoomIn_ButtonNC.Image, 1, True)
+            DataVar_ZoomMax_ButtonNC.Image = DpiScaler.ResizeImage(DataVar_ZoomMax_ButtonNC.Image, 1, True)
+            ZoomIn_DataVarNumber_ButtonNC.Image = DpiScaler.ResizeImage(ZoomIn_DataVarNumber_ButtonNC.Image, 1, True)
+            ZoomMax_DataVarNumber_ButtonNC.Image = DpiScaler.ResizeImage(ZoomMax_DataVarNumber_ButtonNC.Image, 1, True)
 
-            actionButton1.Image = DpiScaler.ResizeImage(actionButton1.Image, 1, True)
-            actionButton2.Image = DpiScaler.ResizeImage(actionButton2.Image, 1, True)
+            cmdSelSelect.Image = DpiScaler.ResizeImage(cmdSelSelect.Image, 1, True)
+            cmdSelRemove.Image = DpiScaler.ResizeImage(cmdSelRemove.Image, 1, True)
 
-            iconControl11.Image = DpiScaler.ResizeImage(iconControl11.Image, 1, True)
-            iconControl12.Image = DpiScaler.ResizeImage(iconControl12.Image, 1, True)
-            iconControl13.Image = DpiScaler.ResizeImage(iconControl13.Image, 1, True)
-            iconControl14.Image = DpiScaler.ResizeImage(iconControl14.Image, 1, True)
-            iconControl15.Image = DpiScaler.ResizeImage(iconControl15.Image, 1, True)
+            VariableNameToolStripMenuItem.Image = DpiScaler.ResizeImage(VariableNameToolStripMenuItem.Image, 1, True)
+            VariableLabelToolStripMenuItem.Image = DpiScaler.ResizeImage(VariableLabelToolStripMenuItem.Image, 1, True)
+            SortToolStripMenuItem1.Image = DpiScaler.ResizeImage(SortToolStripMenuItem1.Image, 1, True)
+            SortByToolStripMenuItem.Image = DpiScaler.ResizeImage(SortByToolStripMenuItem.Image, 1, True)
+            SortUpToolStripMenuItem2.Image = DpiScaler.ResizeImage(SortUpToolStripMenuItem2.Image, 1, True)
 
-            iconControl16.Image = DpiScaler.ResizeImage(iconControl16.Image, 1, True)
+            SortDownToolStripMenuItem3.Image = DpiScaler.ResizeImage(SortDownToolStripMenuItem3.Image, 1, True)
 
-            actionButton3.Image = DpiScaler.ResizeImage(actionButton3.Image, 1, True)
-            actionButton4.Image = DpiScaler.ResizeImage(actionButton4.Image, 1, True)
-            actionButton5.Image = DpiScaler.ResizeImage(actionButton5.Image, 1, True)
-            actionButton6.Image = DpiScaler.ResizeImage(actionButton6.Image, 1, True)
-            actionButton7.Image = DpiScaler.ResizeImage(actionButton7.Image, 1, True)
-            actionButton8.Image = DpiScaler.ResizeImage(actionButton8.Image, 1, True)
+            cmdSelAdd.Image = DpiScaler.ResizeImage(cmdSelAdd.Image, 1, True)
+            cmdSelRemoveAll.Image = DpiScaler.ResizeImage(cmdSelRemoveAll.Image, 1, True)
+            cmdSelDown.Image = DpiScaler.ResizeImage(cmdSelDown.Image, 1, True)
+            cmdSelDelete.Image = DpiScaler.ResizeImage(cmdSelDelete.Image, 1, True)
+            cmdSelUp.Image = DpiScaler.ResizeImage(cmdSelUp.Image, 1, True)
+            cmdSelTop.Image = DpiScaler.ResizeImage(cmdSelTop.Image, 1, True)
 
-            iconControl17.Image = DpiScaler.ResizeImage(iconControl17.Image, 1, True)
+            MenuStrip6Item.Image = DpiScaler.ResizeImage(MenuStrip6Item.Image, 1, True)
 
         End If
         ' This icon is shrunk to 0.8 on every display, not only on high DPI.
@@ -102,21 +102,21 @@ Partial Public NotInheritable Class VarSelFrm
         ' When columns come from a file, the label panel and both option controls are hidden and
         ' no splitter layout is restored.
         If Not _hasFilter Then
-            mainSplitContainer.Panel1MinSize = DpiScaler.ScaleHeight(320)
-            mainSplitContainer.Panel2MinSize = DpiScaler.ScaleHeight(146)
+            splVarSelTopMid.Panel1MinSize = DpiScaler.ScaleHeight(320)
+            splVarSelTopMid.Panel2MinSize = DpiScaler.ScaleHeight(146)
             If UseItemListBox Then
                 ' With no saved value the splitter sits the label box height above the bottom,
                 ' e.g. a 700 px container at 100% scaling gives 500. The stored value is cut to
                 ' its integer part.
-                mainSplitContainer.SplitterDistance = MathHelper.ParseIntegerPart(DpiScaler.GetSetting(DpiScaler.ConfigScope.FormLayout, Me.Name, StringTable2.GetText(327827), mainSplitContainer.Height - DpiScaler.ScaleHeight(HighlightTone), 500))
+                splVarSelTopMid.SplitterDistance = MathHelper.ParseIntegerPart(DpiScaler.GetSetting(DpiScaler.ConfigScope.FormLayout, Me.Name, StringTable2.GetText(327827), splVarSelTopMid.Height - DpiScaler.ScaleHeight(HighlightTone), 500))
             Else
-                mainSplitContainer.SplitterDistance = MathHelper.ParseIntegerPart(DpiScaler.GetSetting(DpiScaler.ConfigScope.FormLayout, Me.Name, StringTable2.GetText(327907), mainSplitContainer.Height - DpiScaler.ScaleHeight(HighlightTone), 500))
+                splVarSelTopMid.SplitterDistance = MathHelper.ParseIntegerPart(DpiScaler.GetSetting(DpiScaler.ConfigScope.FormLayout, Me.Name, StringTable2.GetText(327907), splVarSelTopMid.Height - DpiScaler.ScaleHeight(HighlightTone), 500))
             End If
             ShowLabelPanel(CBool(DpiScaler.GetSetting(DpiScaler.ConfigScope.FormLayout, Me.Name, StringTable2.GetText(327804), True, 500)))
         Else
             ShowLabelPanel(False)
-            optionsControl1.Visible = False
-            optionsControl2.Visible = False
+            MenuStrip5.Visible = False
+            MenuStrip6.Visible = False
         End If
 
         'Set form text
@@ -130,20 +130,20 @@ Partial Public NotInheritable Class VarSelFrm
 
         'Set multiple versus single select options
         If UseItemListBox = True Then
-            variablesListBox.SelectionMode = SelectionMode.MultiExtended
-            multiSelectControl.Visible = True
+            VarsListBox.SelectionMode = SelectionMode.MultiExtended
+            panUpDashboard.Visible = True
             _currentPage = ReportSettings.MultiSelectCount
         Else
-            variablesListBox.SelectionMode = SelectionMode.One
-            multiSelectControl.Visible = False
+            VarsListBox.SelectionMode = SelectionMode.One
+            panUpDashboard.Visible = False
             _currentPage = ReportSettings.SingleSelectCount
-            multiOnlyControl.Visible = False
-            multiSelectControl.Visible = False
+            panVarSelBottom.Visible = False
+            panUpDashboard.Visible = False
         End If
 
         'Fix height in listbox boxes
-        variablesListBox.ItemHeight = DpiScaler.ScaleHeight(20)
-        selectedListBox.ItemHeight = variablesListBox.ItemHeight
+        VarsListBox.ItemHeight = DpiScaler.ScaleHeight(20)
+        SelectedVarsListBox.ItemHeight = VarsListBox.ItemHeight
 
         'check for valid count
         If _currentPage < 1 Or _currentPage > 15 Then
@@ -240,7 +240,7 @@ Partial Public NotInheritable Class VarSelFrm
         ' The width is measured with the list font on the prefix text plus the variable count, so
         ' it grows with digits: 1200 is wider than 12. This needs _variableCount, so it must come
         ' after the lists are loaded.
-        _firstTextOffset = Me.CreateGraphics.MeasureString(StringTable2.GetText(50052) & _variableCount, variablesListBox.Font).Width
+        _firstTextOffset = Me.CreateGraphics.MeasureString(StringTable2.GetText(50052) & _variableCount, VarsListBox.Font).Width
 
         ' BuildSheet runs last, once every list and flag above is set.
         BuildSheet()

@@ -31,26 +31,26 @@ Partial Public NotInheritable Class VarSelFrm
             FindPreviousButton.Enabled = FindNextButton.Enabled
         End If
         If UseItemListBox Then
-            If ItemListBox.Items.Count > 0 Then
+            If SelectedVarsListBox.Items.Count > 0 Then
                 ' The preview is loaded only for fewer than 1000 items. At 1000 or more the grid
                 ' is still scrolled but not reloaded.
-                If ItemListBox.Items.Count < 1000 Then
+                If SelectedVarsListBox.Items.Count < 1000 Then
                     LoadItemPreview()
                 End If
                 If Not _hasFilter Then
                     ' With several items the preview column is aligned left; a single item is
                     ' centred.
-                    If ItemListBox.Items.Count > 1 Then
-                        Me.ShowPreviewColumn(Me.GetPreviewColumn(ItemListBox), HorizontalPosition.Left)
+                    If SelectedVarsListBox.Items.Count > 1 Then
+                        Me.ShowPreviewColumn(Me.GetPreviewColumn(SelectedVarsListBox), HorizontalPosition.Left)
                     Else
-                        Me.ShowPreviewColumn(Me.GetPreviewColumn(ItemListBox), HorizontalPosition.Center)
+                        Me.ShowPreviewColumn(Me.GetPreviewColumn(SelectedVarsListBox), HorizontalPosition.Center)
                     End If
                 End If
             End If
             UpdateButtonStates()
             UpdateButtonState()
         ElseIf Not _hasFilter Then
-            If ColumnListBox.SelectedItems.Count > 0 Then
+            If VarsListBox.SelectedItems.Count > 0 Then
                 ' The grid column is one less than the name's position in ColumnNames, so a name
                 ' at index 3 scrolls to column 2. A name not in the array gives -2.
                 Dim column As Integer = Array.IndexOf(ColumnNames, _searchText) - 1
@@ -104,10 +104,10 @@ Partial Public NotInheritable Class VarSelFrm
         If Not _hasFilter Then
             DpiScaler.WriteSetting(DpiScaler.ConfigScope.FormState, Me.Name, StringTable2.GetText(327804), _isLoadingData.ToString(), True)
             If UseItemListBox Then
-                DpiScaler.WriteSetting(DpiScaler.ConfigScope.FormLayout, Me.Name, StringTable2.GetText(327827), PreviewSplitContainer.SplitterDistance.ToString(), True)
+                DpiScaler.WriteSetting(DpiScaler.ConfigScope.FormLayout, Me.Name, StringTable2.GetText(327827), splVarSelTopMid.SplitterDistance.ToString(), True)
                 DpiScaler.SaveFormLayout(Me, StringTable2.GetText(327878))
             Else
-                DpiScaler.WriteSetting(DpiScaler.ConfigScope.FormLayout, Me.Name, StringTable2.GetText(327907), PreviewSplitContainer.SplitterDistance.ToString(), True)
+                DpiScaler.WriteSetting(DpiScaler.ConfigScope.FormLayout, Me.Name, StringTable2.GetText(327907), splVarSelTopMid.SplitterDistance.ToString(), True)
                 DpiScaler.SaveFormLayout(Me, StringTable2.GetText(327954))
             End If
         End If

@@ -7,7 +7,7 @@ Namespace BRAVATRO
 #Region "Handlers"
 
         ''' <summary>
-        ''' Draw handler for lstContinuous. Besides painting, it keeps the grid column selection in
+        ''' Draw handler for VarsListBox. Besides painting, it keeps the grid column selection in
         ''' step with the list: a selected item adds its column and an unselected one removes it.
         ''' Painting therefore changes grid state, so code that rearranges the lists sets
         ''' _isUpdating first.
@@ -29,13 +29,13 @@ Namespace BRAVATRO
             Dim textFont As Font = e.Font
 
             'Calculate what our image will be
-            Dim varname As String = CType(lstContinuous.Items(e.Index), String)
+            Dim varname As String = CType(VarsListBox.Items(e.Index), String)
             Dim imag As Image
             Dim r As Rectangle
             ' ColumnNames entry i names grid column i - 1, so vnum is the zero-based grid column.
             ' A name not found in ColumnNames gives -2.
             Dim vnum As Integer = Array.IndexOf(ColumnNames, varname) - 1
-            Dim searchIndex As Integer = PreviousSearchIndex(lstContinuous)
+            Dim searchIndex As Integer = PreviousSearchIndex(VarsListBox)
             Dim itemSelected As Boolean = (String.Compare(e.State.ToString, DrawItemState.Selected.ToString) > 0)
 
             If itemSelected Then
@@ -45,36 +45,36 @@ Namespace BRAVATRO
 
                 If Not _hasFilter Then
                     'Only if the control is in focus and is not being updated
-                    If lstContinuous.Focused And Not _isUpdating Then
-                        If Not GridSheet.Models.Selection.IsSelected(0, vnum) Then
+                    If VarsListBox.Focused And Not _isUpdating Then
+                        If Not fpunit_Sheet2.Models.Selection.IsSelected(0, vnum) Then
                             'Select the variable if it is not selected
-                            GridSheet.Models.Selection.AddSelection(-1, vnum, -1, 1)
+                            fpunit_Sheet2.Models.Selection.AddSelection(-1, vnum, -1, 1)
 
-                            If GridSheet.Models.Selection.Count = 1 Then
+                            If fpunit_Sheet2.Models.Selection.Count = 1 Then
                                 'Scroll to make the selected column visible
                                 m_cellSelect(vnum, FarPoint.Win.Spread.HorizontalPosition.Center)
                             Else
                                 'If there is more than one selection and the selection is not visible then
                                 'scroll so that it becomes visible
-                                If (vnum - 1) < Grid.GetViewportLeftColumn(0) Then
+                                If (vnum - 1) < fpUnit.GetViewportLeftColumn(0) Then
                                     m_cellSelect(vnum - 1, FarPoint.Win.Spread.HorizontalPosition.Left)
                                 End If
                                 ' Same on the right: for vnum 20 with right column 21, 22 > 21
                                 ' puts column 21 at the right edge.
-                                If (vnum + 2) > Grid.GetViewportRightColumn(0) Then
+                                If (vnum + 2) > fpUnit.GetViewportRightColumn(0) Then
                                     m_cellSelect(vnum + 1, FarPoint.Win.Spread.HorizontalPosition.Right)
                                 End If
                             End If
-                        ElseIf GridSheet.Models.Selection.Count = 1 And _isDirty Then
+                        ElseIf fpunit_Sheet2.Models.Selection.Count = 1 And _isDirty Then
                             m_cellSelect(vnum, FarPoint.Win.Spread.HorizontalPosition.Center)
                         End If
                     End If
                 End If
             Else
                 If Not _isUpdating And Not _hasFilter Then
-                    If GridSheet.Models.Selection.IsSelected(0, vnum) Then
+                    If fpunit_Sheet2.Models.Selection.IsSelected(0, vnum) Then
                         'Deselect the variable if it is selected
-                        GridSheet.Models.Selection.RemoveSelection(-1, vnum, -1, 1)
+                        fpunit_Sheet2.Models.Selection.RemoveSelection(-1, vnum, -1, 1)
                         ' Records that a column was dropped, so the next sole selected item is
                         ' recentered.
                         _isDirty = True
@@ -99,9 +99,9 @@ Namespace BRAVATRO
                 varnum = 0
             End If
 
-            ' Items that are also in lstCategories are drawn grey and get the checked image:
+            ' Items that are also in SelectedVarsListBox are drawn grey and get the checked image:
             ' varnum 1 becomes 3 and 0 becomes 2.
-            If lstCategories.Items.Contains(varname) Then
+            If SelectedVarsListBox.Items.Contains(varname) Then
                 If itemSelected Then
                     textBrush.Color = Drawing.Color.FromArgb(HighlightTone, HighlightTone, HighlightTone)
                 Else
@@ -177,7 +177,7 @@ Namespace BRAVATRO
                     ' Measured before srcName is replaced by the bracketed label, so the label
                     ' starts right after the name. xstart already includes _firstTextOffset when
                     ' column names are shown.
-                    TextSize = Me.CreateGraphics.MeasureString(srcName, lstContinuous.Font).Width
+                    TextSize = Me.CreateGraphics.MeasureString(srcName, VarsListBox.Font).Width
                     If itemSelected Then
                         If textBrush.Color = Drawing.Color.Black Then
                             textBrush.Color = Drawing.Color.White
@@ -195,7 +195,7 @@ Namespace BRAVATRO
         End Sub
 
         ''' <summary>
-        ''' Draw handler for lstCategories. It changes the grid selection only while lstContinuous
+        ''' Draw handler for SelectedVarsListBox. It changes the grid selection only while VarsListBox
         ''' lacks focus, so the two lists never both push their selection at once. Only the two
         ''' marker images are used here, and no image is drawn while a filter is active.
         ''' </summary>
@@ -216,11 +216,11 @@ Namespace BRAVATRO
             Dim textFont As Font = e.Font
 
             'Calculate what our image will be
-            Dim varname As String = CType(lstCategories.Items(e.Index), String)
+            Dim varname As String = CType(SelectedVarsListBox.Items(e.Index), String)
             Dim imag As Image
             Dim r As Rectangle
             Dim vnum As Integer = Array.IndexOf(ColumnNames, varname) - 1
-            Dim searchIndex As Integer = PreviousSearchIndex(lstCategories)
+            Dim searchIndex As Integer = PreviousSearchIndex(SelectedVarsListBox)
             Dim itemSelected As Boolean = (String.Compare(e.State.ToString, DrawItemState.Selected.ToString) > 0)
 
             If itemSelected Then
@@ -230,35 +230,35 @@ Namespace BRAVATRO
 
                 If Not _hasFilter Then
                     'Only if the first list is not in focus and no update is running
-                    If Not lstContinuous.Focused And Not _isUpdating Then
-                        If Not GridSheet.Models.Selection.IsSelected(0, vnum) Then
+                    If Not VarsListBox.Focused And Not _isUpdating Then
+                        If Not fpunit_Sheet2.Models.Selection.IsSelected(0, vnum) Then
                             'Select the variable if it is not selected
-                            GridSheet.Models.Selection.AddSelection(-1, vnum, -1, 1)
+                            fpunit_Sheet2.Models.Selection.AddSelection(-1, vnum, -1, 1)
 
-                            If GridSheet.Models.Selection.Count = 1 Then
+                            If fpunit_Sheet2.Models.Selection.Count = 1 Then
                                 'Scroll to make the selected column visible
                                 m_cellSelect(vnum, FarPoint.Win.Spread.HorizontalPosition.Center)
                             Else
                                 'If there is more than one selection and the selection is not visible then
                                 'scroll so that it becomes visible
-                                If (vnum - 1) < Grid.GetViewportLeftColumn(0) Then
+                                If (vnum - 1) < fpUnit.GetViewportLeftColumn(0) Then
                                     m_cellSelect(vnum - 1, FarPoint.Win.Spread.HorizontalPosition.Left)
                                 End If
-                                If (vnum + 2) > Grid.GetViewportRightColumn(0) Then
+                                If (vnum + 2) > fpUnit.GetViewportRightColumn(0) Then
                                     m_cellSelect(vnum + 1, FarPoint.Win.Spread.HorizontalPosition.Right)
                                 End If
                             End If
-                        ElseIf GridSheet.Models.Selection.Count = 1 And _isDirty Then
+                        ElseIf fpunit_Sheet2.Models.Selection.Count = 1 And _isDirty Then
                             m_cellSelect(vnum, FarPoint.Win.Spread.HorizontalPosition.Center)
                         End If
                     End If
                 End If
             Else
                 ' Deselection follows the same focus rule as selection above.
-                If Not lstContinuous.Focused And Not _isUpdating And Not _hasFilter Then
-                    If GridSheet.Models.Selection.IsSelected(0, vnum) Then
+                If Not VarsListBox.Focused And Not _isUpdating And Not _hasFilter Then
+                    If fpunit_Sheet2.Models.Selection.IsSelected(0, vnum) Then
                         'Deselect the variable if it is selected
-                        GridSheet.Models.Selection.RemoveSelection(-1, vnum, -1, 1)
+                        fpunit_Sheet2.Models.Selection.RemoveSelection(-1, vnum, -1, 1)
                         _isDirty = True
                     End If
                 End If
@@ -320,7 +320,7 @@ Namespace BRAVATRO
 
             If _isClosing Then
                 If Me._itemLabels(vnum + 1) <> "" Then
-                    TextSize = Me.CreateGraphics.MeasureString(srcName, lstContinuous.Font).Width
+                    TextSize = Me.CreateGraphics.MeasureString(srcName, VarsListBox.Font).Width
                     If itemSelected Then
                         If textBrush.Color = Drawing.Color.Black Then
                             textBrush.Color = Drawing.Color.White
@@ -339,14 +339,14 @@ Namespace BRAVATRO
 
         Private Sub RestoreSelectedItems(ByVal sender As Object, ByVal e As System.EventArgs)
             'Save the original set of selected items.
-            Dim count As Integer = lstContinuous.SelectedIndices.Count
+            Dim count As Integer = VarsListBox.SelectedIndices.Count
             Dim items As String()
             ' items is one-based, and slot 0 stays unused. With no selection both loops do
             ' nothing.
             ReDim items(count)
             Dim i As Integer
             For i = 1 To count
-                items(i) = lstContinuous.SelectedItems(i - 1)
+                items(i) = VarsListBox.SelectedItems(i - 1)
             Next i
 
             ' The saved names are reselected after ClearItemList. IsReadOnly stays True for the
@@ -354,16 +354,16 @@ Namespace BRAVATRO
             IsReadOnly = True
             ClearItemList()
 
-            lstContinuous.BeginUpdate()
+            VarsListBox.BeginUpdate()
             ' The handler is detached so that re-adding items does not raise SelectedIndexChanged
             ' once per item.
-            RemoveHandler lstContinuous.SelectedIndexChanged, AddressOf lstContinuous_SelectedIndexChanged
+            RemoveHandler VarsListBox.SelectedIndexChanged, AddressOf lstContinuous_SelectedIndexChanged
             For i = 1 To count
-                lstContinuous.SelectedItems.Add(items(i))
+                VarsListBox.SelectedItems.Add(items(i))
             Next i
-            AddHandler lstContinuous.SelectedIndexChanged, AddressOf lstContinuous_SelectedIndexChanged
+            AddHandler VarsListBox.SelectedIndexChanged, AddressOf lstContinuous_SelectedIndexChanged
 
-            lstContinuous.EndUpdate()
+            VarsListBox.EndUpdate()
 
             IsReadOnly = False
             ScrollToSelection()
@@ -375,16 +375,16 @@ Namespace BRAVATRO
             ' moved.
             _isUpdating = True
             Dim index As Integer
-            Dim list As ListBox = lstCategories
+            Dim list As ListBox = SelectedVarsListBox
             AppHelpers.MoveSelectedItems(list, 0)
             SetSelectedVarsListBox(CType(list, RENLEVO1.ListBoxNC))
             _isUpdating = False
             UpdateButtonStates()
             ' If the last item is selected, scroll so the lowest selected index is at the top.
-            For Each index In lstCategories.SelectedIndices
-                If index = lstCategories.Items.Count - 1 Then
+            For Each index In SelectedVarsListBox.SelectedIndices
+                If index = SelectedVarsListBox.Items.Count - 1 Then
                     'Scroll to make the selected item visible
-                    lstCategories.TopIndex = lstCategories.SelectedIndex
+                    SelectedVarsListBox.TopIndex = SelectedVarsListBox.SelectedIndex
                 End If
             Next
         End Sub
@@ -396,37 +396,37 @@ Namespace BRAVATRO
         Private Sub UpdateMenuState(ByVal sender As Object, ByVal e As System.EventArgs)
             If Not _hasFilter Then
                 If _allowMulti = True Then
-                    mnu_cntx_contLbl.Visible = False
+                    MenuSel2.Visible = False
                     If _allowSingle Then
-                        mnu_cntx_catCodes.Checked = ShowHidden
+                        MenuSel3.Checked = ShowHidden
                     Else
-                        mnu_cntx_catCodes.Visible = False
+                        MenuSel3.Visible = False
                     End If
                 Else
-                    mnu_cntx_catCodes.Visible = False
-                    mnu_cntx_contLbl.Checked = Not KeepSelection
+                    MenuSel3.Visible = False
+                    MenuSel2.Checked = Not KeepSelection
                 End If
             Else
-                mnu_cntx_contLbl.Visible = False
-                mnu_cntx_catCodes.Visible = False
+                MenuSel2.Visible = False
+                MenuSel3.Visible = False
             End If
 
             If UseItemListBox = True Then
-                mnu_cntx_catLbl.Checked = Not IsPreviewEnabled
+                MenuSel4.Checked = Not IsPreviewEnabled
             Else
-                mnu_cntx_catLbl.Visible = False
+                MenuSel4.Visible = False
             End If
 
-            mnu_cntx_GrphHdr_ColLblAndVal.Checked = ReportSettings.ShowColumnValues
+            MenuSel7.Checked = ReportSettings.ShowColumnValues
 
             If Not _hideSecondaryMenu Then
-                mnu_cntx_varNL.Checked = _isClosing
+                MenuSel8.Checked = _isClosing
             Else
-                mnu_cntx_varNL.Visible = False
+                MenuSel8.Visible = False
             End If
             ' The two layout items act as a pair, and exactly one of them is checked.
-            mnu_cntx_TwoColIn.Checked = Not (ReportSettings.IsAscending)
-            mnu_cntx_OneColIn.Checked = ReportSettings.IsAscending
+            MenuSel5.Checked = Not (ReportSettings.IsAscending)
+            MenuSel6.Checked = ReportSettings.IsAscending
 
         End Sub
 
@@ -439,31 +439,31 @@ Namespace BRAVATRO
             'This routine handles any customized menu clicks.
             Dim nom As String = CType(sender, System.Windows.Forms.ToolStripMenuItem).Name
 
-            If (nom = mnu_cntx_contLbl.Name) Then
+            If (nom = MenuSel2.Name) Then
                 KeepSelection = Not (KeepSelection)
                 InputValues(True)
-            ElseIf (nom = mnu_cntx_catCodes.Name) Then
+            ElseIf (nom = MenuSel3.Name) Then
                 ShowHidden = Not (ShowHidden)
                 InputValues(True)
-            ElseIf (nom = mnu_cntx_catLbl.Name) Then
+            ElseIf (nom = MenuSel4.Name) Then
                 IsPreviewEnabled = Not (IsPreviewEnabled)
                 InputValues(True)
-            ElseIf (nom = mnu_cntx_GrphHdr_ColLblAndVal.Name) Then
+            ElseIf (nom = MenuSel7.Name) Then
                 'Toggle the display of column labels and values.
                 ReportSettings.ShowColumnValues = Not (ReportSettings.ShowColumnValues)
                 ' Header row 0 follows the same setting as the column names drawn in the lists.
-                GridSheet.ColumnHeader.Rows(0).Visible = ReportSettings.ShowColumnValues
-                lstContinuous.Refresh()
-                lstCategories.Refresh()
-            ElseIf (nom = mnu_cntx_varNL.Name) Then
+                fpunit_Sheet2.ColumnHeader.Rows(0).Visible = ReportSettings.ShowColumnValues
+                VarsListBox.Refresh()
+                SelectedVarsListBox.Refresh()
+            ElseIf (nom = MenuSel8.Name) Then
                 _isClosing = Not (_isClosing)
-                lstContinuous.Refresh()
-                lstCategories.Refresh()
-            ElseIf (nom = mnu_cntx_TwoColIn.Name) Then
+                VarsListBox.Refresh()
+                SelectedVarsListBox.Refresh()
+            ElseIf (nom = MenuSel5.Name) Then
                 'Change from one column to two columns
                 ReportSettings.IsAscending = False
                 InputValues(True)
-            ElseIf (nom = mnu_cntx_OneColIn.Name) Then
+            ElseIf (nom = MenuSel6.Name) Then
                 'Change from two columns to one column
                 ReportSettings.IsAscending = True
                 InputValues(True)
@@ -471,16 +471,16 @@ Namespace BRAVATRO
         End Sub
 
         Private Sub UpdateButtonStates(ByVal sender As Object, ByVal e As System.EventArgs)
-            Dim lst As RENLEVO1.ListBoxNC = lstCategories
+            Dim lst As RENLEVO1.ListBoxNC = SelectedVarsListBox
 
             'Enable the menu items based on whether items are selected or not.
-            mnuRemoveSelected.Enabled = (lst.SelectedItems.Count > 0)
-            mnuClearList.Enabled = (lst.SelectedItems.Count > 0)
-            mnuSortDescending.Enabled = (lst.SelectedItems.Count > 0)
-            mnuSortAscending.Enabled = (lst.SelectedItems.Count > 0)
+            SortToolStripMenuItem1.Enabled = (lst.SelectedItems.Count > 0)
+            SortByToolStripMenuItem.Enabled = (lst.SelectedItems.Count > 0)
+            SortUpToolStripMenuItem2.Enabled = (lst.SelectedItems.Count > 0)
+            SortDownToolStripMenuItem3.Enabled = (lst.SelectedItems.Count > 0)
             ' Select All is disabled when every item is selected, which includes an empty list (0
             ' = 0).
-            mnuSelectAll.Enabled = Not (lst.SelectedItems.Count = lst.Items.Count)
+            VariableLabelToolStripMenuItem.Enabled = Not (lst.SelectedItems.Count = lst.Items.Count)
 
             lst = Nothing
         End Sub
@@ -491,15 +491,15 @@ Namespace BRAVATRO
             Dim item As String
             Dim nom As String = CType(sender, System.Windows.Forms.ToolStripMenuItem).Name
 
-            If (nom = mnuSelectAll.Name) Then
+            If (nom = VariableLabelToolStripMenuItem.Name) Then
                 'Select the grid columns of the first hundred items in the list.
                 PrepareSelection()
                 ' DoEvents lets pending repaints, whose draw handlers edit the grid selection, run
                 ' before the selection is cleared and again before it is rebuilt.
                 Application.DoEvents()
-                GridSheet.Models.Selection.ClearSelection()
+                fpunit_Sheet2.Models.Selection.ClearSelection()
                 Application.DoEvents()
-                Dim lst As RENLEVO1.ListBoxNC = lstCategories
+                Dim lst As RENLEVO1.ListBoxNC = SelectedVarsListBox
                 If lst.Items.Count > 0 Then
                     vnum = Array.IndexOf(ColumnNames, lst.Items(0)) - 1
                     ' Scrolls the first item's column to the left edge before selecting the
@@ -514,25 +514,25 @@ Namespace BRAVATRO
                             Exit For
                         End If
                         vnum = Array.IndexOf(ColumnNames, item) - 1
-                        If Not GridSheet.Models.Selection.IsSelected(0, vnum) Then
-                            GridSheet.Models.Selection.AddSelection(-1, vnum, -1, 1)
+                        If Not fpunit_Sheet2.Models.Selection.IsSelected(0, vnum) Then
+                            fpunit_Sheet2.Models.Selection.AddSelection(-1, vnum, -1, 1)
                         End If
                     Next
                 End If
                 lst = Nothing
                 UpdateButtonStates()
-            ElseIf (nom = mnuRemoveSelected.Name) Then
+            ElseIf (nom = SortToolStripMenuItem1.Name) Then
                 RemoveSelectedItems()
-            ElseIf (nom = mnuClearList.Name) Then
+            ElseIf (nom = SortByToolStripMenuItem.Name) Then
                 ClearItemList()
-                Dim hasFocus As Boolean = lstContinuous.Focus()
-            ElseIf (nom = mnuSortDescending.Name) Then
+                Dim hasFocus As Boolean = VarsListBox.Focus()
+            ElseIf (nom = SortUpToolStripMenuItem2.Name) Then
                 ' Blocks grid sync from the draw handlers while the items are reordered.
                 _isUpdating = True
                 SortListBoxItems(False)
                 _isUpdating = False
                 UpdateButtonStates()
-            ElseIf (nom = mnuSortAscending.Name) Then
+            ElseIf (nom = SortDownToolStripMenuItem3.Name) Then
                 _isUpdating = True
                 SortListBoxItems(True)
                 _isUpdating = False

@@ -12,39 +12,39 @@ Partial Public NotInheritable Class VarSelFrm
 
     Private Sub RefreshOptionMenu(ByVal sender As System.Object, ByVal e As System.EventArgs)
         If UseItemListBox Then
-            optOriginal.Checked = Not ReportSettings.ShowLabels
-            optLabels.Checked = ReportSettings.ShowLabels
-            optShortList.Text = StringTable2.GetText(327979)
-            optMasterList.Text = StringTable2.GetText(328048)
+            MenuStrip6Item1.Checked = Not ReportSettings.ShowLabels
+            MenuStrip6Item2.Checked = ReportSettings.ShowLabels
+            MenuStrip6Item3.Text = StringTable2.GetText(327979)
+            MenuStrip6Item4.Text = StringTable2.GetText(328048)
         Else
             ' Without the item list box the name/label choice does not apply, so both options and
             ' their separator are hidden.
-            optOriginal.Text = ""
-            optLabels.Text = ""
-            optOriginal.Visible = False
-            optLabels.Visible = False
-            mnuSeparator.Visible = False
-            optShortList.Text = StringTable2.GetText(328115)
-            optMasterList.Text = StringTable2.GetText(328166)
+            MenuStrip6Item1.Text = ""
+            MenuStrip6Item2.Text = ""
+            MenuStrip6Item1.Visible = False
+            MenuStrip6Item2.Visible = False
+            ToolStripSeparator10.Visible = False
+            MenuStrip6Item3.Text = StringTable2.GetText(328115)
+            MenuStrip6Item4.Text = StringTable2.GetText(328166)
         End If
-        optShortList.Checked = Not IncludeAll
-        optMasterList.Checked = IncludeAll
+        MenuStrip6Item3.Checked = Not IncludeAll
+        MenuStrip6Item4.Checked = IncludeAll
     End Sub
     Private Sub OnOptionMenuClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' Dispatch is by menu item Name, so sender must be a ToolStripMenuItem or CType throws.
         Select Case CType(sender, ToolStripMenuItem).Name
-            Case optOriginal.Name
+            Case MenuStrip6Item1.Name
                 ReportSettings.ShowLabels = False
-            Case optLabels.Name
+            Case MenuStrip6Item2.Name
                 ReportSettings.ShowLabels = True
-            Case optShortList.Name
+            Case MenuStrip6Item3.Name
                 IncludeAll = False
                 ' Switching between the short and master list only repaints the list; nothing is
                 ' reloaded here.
-                ListBoxVariables.Refresh()
-            Case optMasterList.Name
+                SelectedVarsListBox.Refresh()
+            Case MenuStrip6Item4.Name
                 IncludeAll = True
-                ListBoxVariables.Refresh()
+                SelectedVarsListBox.Refresh()
         End Select
     End Sub
     ''' <summary>
@@ -52,22 +52,22 @@ Partial Public NotInheritable Class VarSelFrm
     ''' other key and every other control fall through to the base handler.
     ''' </summary>
     Protected Overrides Function ProcessCmdKey(ByRef msg As System.Windows.Forms.Message, ByVal keyData As System.Windows.Forms.Keys) As Boolean
-        If ListBoxVariables.Focused Then
+        If SelectedVarsListBox.Focused Then
             If keyData = Keys.Delete Then
                 RemoveSelectedItems()
                 ' Removing items can move focus off the list, so it is put back for repeated
                 ' Delete presses.
-                Dim focusOK As Boolean = ListBoxVariables.Focus()
+                Dim focusOK As Boolean = SelectedVarsListBox.Focus()
                 Return True
             Else
                 Return MyBase.ProcessCmdKey(msg, keyData)
             End If
-        ElseIf SelectedVariables.Focused Then
+        ElseIf VarsListBox.Focused Then
             If keyData = Keys.Space Then
                 If UseItemListBox Then
                     ScrollToSelection()
                 Else
-                    cmdOK.PerformClick()
+                    btnOK.PerformClick()
                 End If
                 Return True
             Else
@@ -86,21 +86,21 @@ Partial Public NotInheritable Class VarSelFrm
         ' filter.
         If _hasFilter Then Exit Sub
         ' Clear and size the Sheet.
-        Dim spread As FpSpread = tdata
+        Dim spread As FpSpread = fpUnit
         ExportHelpers.ApplySpreadDefaults(spread, False)
         SetSomeWidths(spread)
-        actions = tdata.GetActionMap()
+        actions = fpUnit.GetActionMap()
         actions.Remove(StringTable2.GetText(328219))
 
-        tdata.SelectionBlockOptions = SelectionBlockOptions.None
+        fpUnit.SelectionBlockOptions = SelectionBlockOptions.None
         ' Every column is locked below, so locked cells show the normal arrow instead of the
         ' locked cursor.
-        tdata.SetCursor(CursorType.LockedCell, Cursors.Default)
-        Dim sheet As SheetView = tdata_Sheet1
+        fpUnit.SetCursor(CursorType.LockedCell, Cursors.Default)
+        Dim sheet As SheetView = fpunit_Sheet2
         ExportHelpers.ClearSheet(sheet)
         SizeThisSheet(sheet)
         ' We want to start with a blank page
-        With tdata_Sheet1
+        With fpunit_Sheet2
             .OperationMode = OperationMode.ReadOnly
             .DefaultStyle.BackColor = System.Drawing.Color.WhiteSmoke
             .RowCount = DefaultRowCount
@@ -157,16 +157,16 @@ Partial Public NotInheritable Class VarSelFrm
         Select Case ExportHelpers.GetVarType(CurrCol)
             Case ValueModule.DataKind.Ascending2
                 Dim CellType As New ValueModule.ComboCellType(cellLabel, CurrCol)
-                tdata_Sheet1.Columns(CurrCol - 1).CellType = CellType
-                tdata_Sheet1.Columns(CurrCol - 1).Editor = AppContext.ChartFormFactory.CurrCItems.ComboEditor
+                fpunit_Sheet2.Columns(CurrCol - 1).CellType = CellType
+                fpunit_Sheet2.Columns(CurrCol - 1).Editor = AppContext.ChartFormFactory.CurrCItems.ComboEditor
             Case ValueModule.DataKind.Text2
                 Dim CellType As New ImportSettings.ImportState(CurrCol)
-                tdata_Sheet1.Columns(CurrCol - 1).CellType = CellType
-                tdata_Sheet1.Columns(CurrCol - 1).Editor = AppContext.ChartFormFactory.CurrCItems.TextEditor
+                fpunit_Sheet2.Columns(CurrCol - 1).CellType = CellType
+                fpunit_Sheet2.Columns(CurrCol - 1).Editor = AppContext.ChartFormFactory.CurrCItems.TextEditor
             Case ValueModule.DataKind.Date2
                 Dim CellType As New ImportSettings.CheckCellType(cellLabel, CurrCol)
-                tdata_Sheet1.Columns(CurrCol - 1).CellType = CellType
-                tdata_Sheet1.Columns(CurrCol - 1).Editor = AppContext.ChartFormFactory.CurrCItems.CheckEditor
+                fpunit_Sheet2.Columns(CurrCol - 1).CellType = CellType
+                fpunit_Sheet2.Columns(CurrCol - 1).Editor = AppContext.ChartFormFactory.CurrCItems.CheckEditor
         End Select
 
     End Sub
@@ -211,7 +211,7 @@ Partial Public NotInheritable Class VarSelFrm
     End Function
     Private Function GetSelectedIndices(ByRef VarSub() As Integer) As Integer
         Dim NumSelected As Integer
-        NumSelected = SelectedVariables.SelectedItems.Count
+        NumSelected = VarsListBox.SelectedItems.Count
         ' VarSub gets NumSelected + 1 slots; callers should use only the first NumSelected, which
         ' the return value gives.
         ReDim VarSub(NumSelected)
@@ -219,14 +219,14 @@ Partial Public NotInheritable Class VarSelFrm
         If Not ReportSettings.IsAscending Then
             Dim i As Integer
             For i = 0 To NumSelected - 1
-                VarSub(i) = SelectedVariables.SelectedIndices.Item(i)
+                VarSub(i) = VarsListBox.SelectedIndices.Item(i)
             Next
         Else
             Dim j As Integer
             Dim curvar As Integer
             For j = 0 To NumSelected - 1
                 For curvar = 1 To _variableCount
-                    test = SelectedVariables.SelectedItems.Item(j)
+                    test = VarsListBox.SelectedItems.Item(j)
                     ' Items are matched to columns by their text with this marker removed,
                     ' ignoring case; an unmatched item leaves its slot at 0.
                     test = Replace(CStr(test), StringTable2.GetText(181313), "")
@@ -243,47 +243,47 @@ Partial Public NotInheritable Class VarSelFrm
     End Function
     ' User wants to see this column, add it 
     Private Sub SyncListSelection(ByVal ramount As SelectMode)
-        If SelectedVariables.SelectedIndex <> -1 Then
+        If VarsListBox.SelectedIndex <> -1 Then
             Me.Cursor = Cursors.WaitCursor ' while there's many selected
 
             _isUpdating = True
             Dim index As Integer
             index = 0
             ' One inserts at the top, Selected inserts at the current selection in
-            ' ListBoxVariables, All appends at the end.
+            ' SelectedVarsListBox, All appends at the end.
             If ramount = SelectMode.Selected Then
-                If ListBoxVariables.SelectedItems.Count > 0 Then
-                    index = ListBoxVariables.SelectedIndex
+                If SelectedVarsListBox.SelectedItems.Count > 0 Then
+                    index = SelectedVarsListBox.SelectedIndex
                 End If
             End If
-            ListBoxVariables.BeginUpdate()
-            ListBoxVariables.SelectedItems.Clear()
+            SelectedVarsListBox.BeginUpdate()
+            SelectedVarsListBox.SelectedItems.Clear()
             ' The handler is detached while items are added and selected in code, so those changes
             ' do not fire it; it must be re-added below exactly once.
-            RemoveHandler ListBoxVariables.SelectedIndexChanged, AddressOf ListBoxVariablesSelectedIndexChanged
+            RemoveHandler SelectedVarsListBox.SelectedIndexChanged, AddressOf ListBoxVariablesSelectedIndexChanged
             Dim item As String
-            For Each item In SelectedVariables.SelectedItems
+            For Each item In VarsListBox.SelectedItems
                 ' Items already in the list are skipped, so the list never holds duplicates.
-                If Not ListBoxVariables.Items.Contains(item) Then
+                If Not SelectedVarsListBox.Items.Contains(item) Then
                     Select Case ramount
                         Case SelectMode.One, SelectMode.Selected
-                            ListBoxVariables.Items.Insert(index, item)
+                            SelectedVarsListBox.Items.Insert(index, item)
                             index = index + 1
-                            ListBoxVariables.SelectedItems.Add(item)
+                            SelectedVarsListBox.SelectedItems.Add(item)
                         Case SelectMode.All
-                            Dim item_index As Integer = ListBoxVariables.Items.Add(item)
-                            ListBoxVariables.SelectedItems.Add(item)
+                            Dim item_index As Integer = SelectedVarsListBox.Items.Add(item)
+                            SelectedVarsListBox.SelectedItems.Add(item)
                     End Select
                 End If
             Next item
-            AddHandler ListBoxVariables.SelectedIndexChanged, AddressOf ListBoxVariablesSelectedIndexChanged
-            ListBoxVariables.EndUpdate()
+            AddHandler SelectedVarsListBox.SelectedIndexChanged, AddressOf ListBoxVariablesSelectedIndexChanged
+            SelectedVarsListBox.EndUpdate()
             If IsPreviewEnabled Then
                 RefreshPreview(False)
             End If
 
             _isUpdating = False
-            Dim focusOK As Boolean = ListBoxVariables.Focus()
+            Dim focusOK As Boolean = SelectedVarsListBox.Focus()
 
             UpdateButtonState()
             UpdateButtonStates()
@@ -295,15 +295,15 @@ Partial Public NotInheritable Class VarSelFrm
     End Sub
 
     Private Sub SyncSheetSelection(ByVal varList As ListBox)
-        If Not (varList.SelectedItems.Count = tdata_Sheet1.Models.Selection.Count) And Not _hasFilter Then
+        If Not (varList.SelectedItems.Count = fpunit_Sheet2.Models.Selection.Count) And Not _hasFilter Then
             Dim col As Integer
-            For col = 1 To tdata_Sheet1.Columns.Count
+            For col = 1 To fpunit_Sheet2.Columns.Count
                 ' Selection is tested in row 0 only; a selected column whose name is no longer in
                 ' the list has its whole column deselected.
-                If tdata_Sheet1.Models.Selection.IsSelected(0, col - 1) Then
+                If fpunit_Sheet2.Models.Selection.IsSelected(0, col - 1) Then
                     'Since column 0 not there, col is offset by one
                     If Not varList.SelectedItems.Contains(ColumnNames(col)) Then
-                        tdata_Sheet1.Models.Selection.RemoveSelection(-1, col - 1, -1, 1)
+                        fpunit_Sheet2.Models.Selection.RemoveSelection(-1, col - 1, -1, 1)
                     End If
                 End If
             Next col
@@ -315,37 +315,37 @@ Partial Public NotInheritable Class VarSelFrm
         If Not UseItemListBox Then Exit Sub
         Dim btn_remove_enabled As Boolean = False
         Dim btn_clear_enabled As Boolean = False
-        If ListBoxVariables.Items.Count > 0 Then
+        If SelectedVarsListBox.Items.Count > 0 Then
             Dim item As String
-            For Each item In SelectedVariables.SelectedItems
+            For Each item In VarsListBox.SelectedItems
                 ' Remove is enabled as soon as one selected variable is not yet in
-                ' ListBoxVariables.
-                If Not ListBoxVariables.Items.Contains(item) Then
+                ' SelectedVarsListBox.
+                If Not SelectedVarsListBox.Items.Contains(item) Then
                     btn_remove_enabled = True
                     Exit For
                 End If
             Next item
         Else
-            If SelectedVariables.SelectedItems.Count > 0 Then
+            If VarsListBox.SelectedItems.Count > 0 Then
                 btn_remove_enabled = True
             End If
         End If
-        If SelectedVariables.SelectedItems.Count > 0 Then
+        If VarsListBox.SelectedItems.Count > 0 Then
             btn_clear_enabled = True
         End If
-        CmdRemove.Enabled = btn_remove_enabled
-        cmdClear.Enabled = btn_clear_enabled
-        If ListBoxVariables.Items.Count > 0 Then
-            ' With items, Remove sits just above the middle of CmdAdd and Clear below it; e.g. Add
+        cmdSelSelect.Enabled = btn_remove_enabled
+        cmdSelRemove.Enabled = btn_clear_enabled
+        If SelectedVarsListBox.Items.Count > 0 Then
+            ' With items, Remove sits just above the middle of panVarSelBottom and Clear below it; e.g. Add
             ' 60, Remove 24, unscaled: Remove.Top = 30 - 24 - 2 = 4, Clear.Top = 4 + 24 + 4 = 32.
-            CmdRemove.Top = CmdAdd.Height / 2 - CmdRemove.Height - DpiScaler.ScaleHeight(2)
-            cmdClear.Top = CmdRemove.Top + CmdRemove.Height + DpiScaler.ScaleHeight(4)
-            cmdClear.Visible = True
+            cmdSelSelect.Top = panVarSelBottom.Height / 2 - cmdSelSelect.Height - DpiScaler.ScaleHeight(2)
+            cmdSelRemove.Top = cmdSelSelect.Top + cmdSelSelect.Height + DpiScaler.ScaleHeight(4)
+            cmdSelRemove.Visible = True
         Else
-            ' With no items, Remove is centred on CmdAdd's height; "/" gives a Double that is
+            ' With no items, Remove is centred on panVarSelBottom's height; "/" gives a Double that is
             ' rounded to even when assigned, e.g. (61 - 24) / 2 = 18.5 becomes 18.
-            CmdRemove.Top = (CmdAdd.Height - CmdRemove.Height) / 2
-            cmdClear.Visible = False
+            cmdSelSelect.Top = (panVarSelBottom.Height - cmdSelSelect.Height) / 2
+            cmdSelRemove.Visible = False
         End If
 
     End Sub

@@ -21,14 +21,14 @@ Partial Public NotInheritable Class VarSelFrm
         End If
 
         _isUpdating = True
-        Dim DVList As ListBoxNC = DataVar_ListBox
-        Filter_DataVar_ButtonNC.Enabled = (DVList.Items.Count <> 0)
+        Dim DVList As ListBoxNC = SelectedVarsListBox
+        cmdSelAdd.Enabled = (DVList.Items.Count <> 0)
         If (DVList.Items.Count = 0) Or (DVList.SelectedItems.Count = 0) Then
-            DataVar_Into_Number_ButtonNC.Enabled = False
-            DataVar_Out_Number_ButtonNC.Enabled = False
-            DataVar_MoveDown_ButtonNC.Enabled = False
-            DataVar_MoveUp_ButtonNC.Enabled = False
-            Deselect_DataVar_ButtonNC.Enabled = False
+            cmdSelTop.Enabled = False
+            cmdSelUp.Enabled = False
+            cmdSelDown.Enabled = False
+            cmdSelRemoveAll.Enabled = False
+            cmdSelDelete.Enabled = False
         Else
             ' SelectedIndex gives the lowest selected index, so the first pair is disabled once
             ' the selection reaches the top or covers every item.
@@ -41,26 +41,26 @@ Partial Public NotInheritable Class VarSelFrm
             ' A focused button that is about to be disabled would lose keyboard focus, so focus is
             ' handed to a button of the other pair.
             If (Not (EnableLeft)) Then
-                If (DataVar_Into_Number_ButtonNC.Focused) Or (DataVar_Out_Number_ButtonNC.Focused) Then
+                If (cmdSelTop.Focused) Or (cmdSelUp.Focused) Then
                     ReturnLeft = True
                 End If
             End If
 
             If (Not (EnableRight)) Then
-                If (DataVar_MoveDown_ButtonNC.Focused) Or (DataVar_MoveUp_ButtonNC.Focused) Then
+                If (cmdSelDown.Focused) Or (cmdSelRemoveAll.Focused) Then
                     ReturnRight = True
                 End If
             End If
 
-            DataVar_Into_Number_ButtonNC.Enabled = EnableLeft
-            DataVar_Out_Number_ButtonNC.Enabled = EnableLeft
-            DataVar_MoveDown_ButtonNC.Enabled = EnableRight
-            DataVar_MoveUp_ButtonNC.Enabled = EnableRight
-            Deselect_DataVar_ButtonNC.Enabled = True
+            cmdSelTop.Enabled = EnableLeft
+            cmdSelUp.Enabled = EnableLeft
+            cmdSelDown.Enabled = EnableRight
+            cmdSelRemoveAll.Enabled = EnableRight
+            cmdSelDelete.Enabled = True
             If (ReturnLeft) Then
-                Dim DummyBoolean As Boolean = DataVar_MoveDown_ButtonNC.Focus()
+                Dim DummyBoolean As Boolean = cmdSelDown.Focus()
             ElseIf (ReturnRight) Then
-                Dim DummyBoolean As Boolean = DataVar_Into_Number_ButtonNC.Focus()
+                Dim DummyBoolean As Boolean = cmdSelTop.Focus()
             End If
         End If
 
@@ -142,11 +142,11 @@ Partial Public NotInheritable Class VarSelFrm
 
         If (HideSelected) Then
             _filteredCount = 0
-            ' Names already in DataVar_ListBox are left out. _filteredCount is the last slot
+            ' Names already in SelectedVarsListBox are left out. _filteredCount is the last slot
             ' filled and is later passed as the upper bound for the refill.
             ReDim _filteredVariables(_variableCount)
             For i = 1 To j
-                If Not (DataVar_ListBox.Items.Contains(DummyVarList2(i))) Then
+                If Not (SelectedVarsListBox.Items.Contains(DummyVarList2(i))) Then
                     _filteredCount = _filteredCount + 1
                     _filteredVariables(_filteredCount) = DummyVarList2(i)
                 End If
@@ -173,7 +173,7 @@ Partial Public NotInheritable Class VarSelFrm
         Dim StoredDVListSortArray() As Integer
         Dim DummyString As String
         Dim j As Integer
-        With DataVar_ListBox
+        With SelectedVarsListBox
             .BeginUpdate()
             NumberOfItems = .Items.Count
             ReDim StoredDVListStringArray(NumberOfItems)

@@ -5,7 +5,7 @@ Partial Public NotInheritable Class VarSelFrm
     Inherits Form
 
     ''' <summary>
-    ''' Fills CBList, or in single-selection mode selects one entry of DisabList, from EnteredValue.
+    ''' Fills SelectedVarsListBox, or in single-selection mode selects one entry of VarsListBox, from EnteredValue.
     ''' Entries are 1-based positions into ColumnNames, given as numbers or names. IsUpdating stays
     ''' True while the lists change and is reset on every exit path.
     ''' </summary>
@@ -94,8 +94,8 @@ Partial Public NotInheritable Class VarSelFrm
             '
             ' Finally, set the variable list box
             Dim ii As Integer
-            CBList.BeginUpdate()
-            DisabList.BeginUpdate()
+            SelectedVarsListBox.BeginUpdate()
+            VarsListBox.BeginUpdate()
             For I = 1 To num
                 VarName = Trim(ExprList(I))
                 If VarName = "" Then GoTo jump
@@ -135,7 +135,7 @@ Partial Public NotInheritable Class VarSelFrm
                 If LB = UB Then UB = 0
                 If UseItemListBox Then
                     Dim lb1 As ListBoxNC
-                    lb1 = Me.CBList
+                    lb1 = Me.SelectedVarsListBox
                     If LB >= 1 And LB <= _variableCount Then
                         ' A range from 3 to 7 adds five names. A reversed range, or an upper end
                         ' past _variableCount, adds only the lower one.
@@ -150,7 +150,7 @@ Partial Public NotInheritable Class VarSelFrm
                     lb1 = Nothing
                 Else
                     Dim lb1 As ListBoxNC
-                    lb1 = Me.DisabList
+                    lb1 = Me.VarsListBox
                     If LB > 0 Then
                         _searchText = ColumnNames(LB)
                         lb1.SelectedItems.Add(_searchText)
@@ -162,8 +162,8 @@ Partial Public NotInheritable Class VarSelFrm
                 End If
 jump:
             Next I
-            Me.CBList.EndUpdate()
-            Me.DisabList.EndUpdate()
+            Me.SelectedVarsListBox.EndUpdate()
+            Me.VarsListBox.EndUpdate()
         End If
         '
 cleanup:
@@ -183,9 +183,9 @@ cleanup:
         Dim nitem As String
         '
         If UseItemListBox Then
-            n = Me.CBList.Items.Count
+            n = Me.SelectedVarsListBox.Items.Count
             ReDim sellist(n)
-            For Each nitem In Me.CBList.Items
+            For Each nitem In Me.SelectedVarsListBox.Items
                 ' The minus one turns positions in ColumnNames into the 0-based indexes that the
                 ' range builder receives.
                 sellist(I) = Array.IndexOf(ColumnNames, nitem) - 1
@@ -259,8 +259,8 @@ cleanup:
     Private Sub ScrollToSelection()
         SyncListSelection(SelectMode.Variables)
         If IsPreviewEnabled Then RefreshPaging(False)
-        Me.DisabList.Refresh()
-        With Me.CBList
+        Me.VarsListBox.Refresh()
+        With Me.SelectedVarsListBox
             ' Brings the selected item to the top of the list box.
             .TopIndex = .SelectedIndex
             ' Brings up the list to be edited.
@@ -286,8 +286,8 @@ cleanup:
         '
         _isUpdating = True
         Me.Cursor = Cursors.WaitCursor
-        Me.CBList.BeginUpdate()
-        With Me.CBList
+        Me.SelectedVarsListBox.BeginUpdate()
+        With Me.SelectedVarsListBox
             ' The first selected position is kept so the item that moves into it can be selected
             ' after removal.
             If .SelectedItems.Count > 0 Then Index = .SelectedIndices(0)
@@ -299,10 +299,10 @@ cleanup:
         End With
 
         If IsPreviewEnabled Then
-            ' The scroll position of DisabList is saved and restored around the reload.
-            i = Me.DisabList.TopIndex
+            ' The scroll position of VarsListBox is saved and restored around the reload.
+            i = Me.VarsListBox.TopIndex
             ReloadFieldList(True)
-            Me.DisabList.TopIndex = i
+            Me.VarsListBox.TopIndex = i
         End If
         _isUpdating = False
 
@@ -310,41 +310,41 @@ cleanup:
         ' Update the rest of the form.
         Me.Cursor = Cursors.WaitCursor
         If Not IsReadOnly Then
-            ' With an empty list the edit buttons are disabled and the focus goes to DisabList. In
+            ' With an empty list the edit buttons are disabled and the focus goes to VarsListBox. In
             ' read-only mode the buttons are left as they are.
-            If Me.CBList.Items.Count = 0 Then
-                Me.BArrow.Enabled = False
-                Me.BZoom.Enabled = False
-                Me.ManFB.Enabled = False
-                Me.AXTxT.Enabled = False
-                Me.BtNumN.Enabled = False
-                Me.DisabList.Focus()
+            If Me.SelectedVarsListBox.Items.Count = 0 Then
+                Me.cmdSelDelete.Enabled = False
+                Me.cmdSelTop.Enabled = False
+                Me.cmdSelUp.Enabled = False
+                Me.cmdSelDown.Enabled = False
+                Me.cmdSelRemoveAll.Enabled = False
+                Me.VarsListBox.Focus()
             Else
                 ' If the removed items were at the end, the last remaining item is selected:
                 ' removing index 4 of 5 items selects index 3.
-                If Index <= Me.CBList.Items.Count - 1 Then
-                    Me.CBList.SelectedIndex = Index
+                If Index <= Me.SelectedVarsListBox.Items.Count - 1 Then
+                    Me.SelectedVarsListBox.SelectedIndex = Index
                 Else
-                    Me.CBList.SelectedIndex = Me.CBList.Items.Count - 1
+                    Me.SelectedVarsListBox.SelectedIndex = Me.SelectedVarsListBox.Items.Count - 1
                 End If
-                Me.BArrow.Enabled = True
+                Me.cmdSelDelete.Enabled = True
             End If
         End If
         ' EndUpdate comes after the new selection is set, so the list is redrawn once.
-        Me.CBList.EndUpdate()
+        Me.SelectedVarsListBox.EndUpdate()
         '
         Call ApplyFilters(ReportSettings.IsAscending, KeepSelection, ShowHidden, IsPreviewEnabled)
         If IsPreviewEnabled Then Call RefreshPaging(False)
         Call UpdateButtonState()
         Call UpdateButtonStates()
 
-        Me.DisabList.Refresh()
+        Me.VarsListBox.Refresh()
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub ClearItemList()
         ' Removes all variables from the list
-        With Me.CBList
+        With Me.SelectedVarsListBox
             .Items.Clear()
         End With
         '
@@ -352,9 +352,9 @@ cleanup:
             If IsPreviewEnabled Then Call ReloadFieldList(True)
             Call UpdateButtonState()
             Call UpdateButtonStates()
-            With Me.DisabList
+            With Me.VarsListBox
                 .Refresh()
-                ' With an empty DisabList the grid is pointed at index 0.
+                ' With an empty VarsListBox the grid is pointed at index 0.
                 If .Items.Count > 0 Then
                     Call SelectVariable(.TopIndex, FarPoint.Win.Spread.HorizontalPosition.Left)
                 Else

@@ -71,6 +71,15 @@ Partial Public NotInheritable Class VarSelFrm
     Friend WithEvents MenuStrip6Item3 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents MenuStrip6Item4 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents btnOK As RENLEVO1.ButtonNC
+    Friend WithEvents instructionLabel As RENLEVO1.LabelNC
+    Friend WithEvents selectionIcon As System.Windows.Forms.PictureBox
+    Friend WithEvents cutpointsLinkLBL As System.Windows.Forms.LinkLabel
+    Friend WithEvents FindPreviousButton As RENLEVO1.ButtonNC
+    Friend WithEvents FindNextButton As RENLEVO1.ButtonNC
+    Friend WithEvents DataVar_ZoomIn_ButtonNC As RENLEVO1.ButtonNC
+    Friend WithEvents DataVar_ZoomMax_ButtonNC As RENLEVO1.ButtonNC
+    Friend WithEvents ZoomIn_DataVarNumber_ButtonNC As RENLEVO1.ButtonNC
+    Friend WithEvents ZoomMax_DataVarNumber_ButtonNC As RENLEVO1.ButtonNC
     Friend WithEvents ToolTip As RENLEVO1.ToolTipNC
 
     'NOTE: The following procedure is required by the Windows Form Designer
@@ -152,6 +161,15 @@ Partial Public NotInheritable Class VarSelFrm
         Me.MenuStrip6Item4 = New System.Windows.Forms.ToolStripMenuItem()
         Me.btnOK = New RENLEVO1.ButtonNC()
         Me.ToolTip = New RENLEVO1.ToolTipNC()
+        Me.instructionLabel = New RENLEVO1.LabelNC()
+        Me.selectionIcon = New System.Windows.Forms.PictureBox()
+        Me.cutpointsLinkLBL = New System.Windows.Forms.LinkLabel()
+        Me.FindPreviousButton = New RENLEVO1.ButtonNC()
+        Me.FindNextButton = New RENLEVO1.ButtonNC()
+        Me.DataVar_ZoomIn_ButtonNC = New RENLEVO1.ButtonNC()
+        Me.DataVar_ZoomMax_ButtonNC = New RENLEVO1.ButtonNC()
+        Me.ZoomIn_DataVarNumber_ButtonNC = New RENLEVO1.ButtonNC()
+        Me.ZoomMax_DataVarNumber_ButtonNC = New RENLEVO1.ButtonNC()
         Me.pan.SuspendLayout()
         Me.panBlueBorder.SuspendLayout()
         Me.panVarSelTopMid.SuspendLayout()
@@ -960,6 +978,93 @@ Partial Public NotInheritable Class VarSelFrm
         Me.panVarDescription.Name = "panVarDescription"
         Me.panVarDescription.Size = New System.Drawing.Size(0, 0)
         Me.panVarDescription.TabIndex = 2
+        Me.panVarDescription.Controls.Add(Me.selectionIcon)
+        Me.panVarDescription.Controls.Add(Me.instructionLabel)
+        Me.panVarDescription.Controls.Add(Me.FindPreviousButton)
+        Me.panVarDescription.Controls.Add(Me.FindNextButton)
+        Me.panVarDescription.Controls.Add(Me.cutpointsLinkLBL)
+        '
+        'selectionIcon
+        '
+        Me.selectionIcon.Image = Global.Charting.ImageResources.Arrow_Menu
+        Me.selectionIcon.Location = New System.Drawing.Point(0, 2)
+        Me.selectionIcon.Name = "selectionIcon"
+        Me.selectionIcon.Size = New System.Drawing.Size(20, 20)
+        Me.selectionIcon.SizeMode = System.Windows.Forms.PictureBoxSizeMode.CenterImage
+        Me.selectionIcon.TabStop = False
+        '
+        'instructionLabel
+        '
+        Me.instructionLabel.AutoSize = True
+        Me.instructionLabel.Location = New System.Drawing.Point(24, 5)
+        Me.instructionLabel.Name = "instructionLabel"
+        Me.instructionLabel.Size = New System.Drawing.Size(300, 15)
+        Me.instructionLabel.TabIndex = 0
+        '
+        'FindPreviousButton
+        '
+        Me.FindPreviousButton.Location = New System.Drawing.Point(420, 0)
+        Me.FindPreviousButton.Name = "FindPreviousButton"
+        Me.FindPreviousButton.Size = New System.Drawing.Size(26, 26)
+        Me.FindPreviousButton.TabIndex = 1
+        Me.FindPreviousButton.UseVisualStyleBackColor = True
+        '
+        'FindNextButton
+        '
+        Me.FindNextButton.Location = New System.Drawing.Point(450, 0)
+        Me.FindNextButton.Name = "FindNextButton"
+        Me.FindNextButton.Size = New System.Drawing.Size(26, 26)
+        Me.FindNextButton.TabIndex = 2
+        Me.FindNextButton.UseVisualStyleBackColor = True
+        '
+        'cutpointsLinkLBL
+        '
+        Me.cutpointsLinkLBL.AutoSize = True
+        Me.cutpointsLinkLBL.Location = New System.Drawing.Point(490, 5)
+        Me.cutpointsLinkLBL.Name = "cutpointsLinkLBL"
+        Me.cutpointsLinkLBL.Size = New System.Drawing.Size(100, 15)
+        Me.cutpointsLinkLBL.TabIndex = 3
+        Me.cutpointsLinkLBL.TabStop = True
+        '
+        'DataVar_ZoomIn_ButtonNC
+        '
+        Me.pnlVarSelTopButtons.Controls.Add(Me.DataVar_ZoomIn_ButtonNC)
+        Me.DataVar_ZoomIn_ButtonNC.Dock = System.Windows.Forms.DockStyle.Right
+        Me.DataVar_ZoomIn_ButtonNC.Image = Global.Charting.ImageResources.Zoom_Minus_Red
+        Me.DataVar_ZoomIn_ButtonNC.Name = "DataVar_ZoomIn_ButtonNC"
+        Me.DataVar_ZoomIn_ButtonNC.Size = New System.Drawing.Size(26, 26)
+        Me.DataVar_ZoomIn_ButtonNC.TabIndex = 40
+        Me.DataVar_ZoomIn_ButtonNC.UseVisualStyleBackColor = True
+        '
+        'DataVar_ZoomMax_ButtonNC
+        '
+        Me.pnlVarSelTopButtons.Controls.Add(Me.DataVar_ZoomMax_ButtonNC)
+        Me.DataVar_ZoomMax_ButtonNC.Dock = System.Windows.Forms.DockStyle.Right
+        Me.DataVar_ZoomMax_ButtonNC.Image = Global.Charting.ImageResources.Zoom_Plus_Red
+        Me.DataVar_ZoomMax_ButtonNC.Name = "DataVar_ZoomMax_ButtonNC"
+        Me.DataVar_ZoomMax_ButtonNC.Size = New System.Drawing.Size(26, 26)
+        Me.DataVar_ZoomMax_ButtonNC.TabIndex = 41
+        Me.DataVar_ZoomMax_ButtonNC.UseVisualStyleBackColor = True
+        '
+        'ZoomIn_DataVarNumber_ButtonNC
+        '
+        Me.panVarDash.Controls.Add(Me.ZoomIn_DataVarNumber_ButtonNC)
+        Me.ZoomIn_DataVarNumber_ButtonNC.Dock = System.Windows.Forms.DockStyle.Bottom
+        Me.ZoomIn_DataVarNumber_ButtonNC.Image = Global.Charting.ImageResources.Zoom_Minus_Red
+        Me.ZoomIn_DataVarNumber_ButtonNC.Name = "ZoomIn_DataVarNumber_ButtonNC"
+        Me.ZoomIn_DataVarNumber_ButtonNC.Size = New System.Drawing.Size(26, 26)
+        Me.ZoomIn_DataVarNumber_ButtonNC.TabIndex = 42
+        Me.ZoomIn_DataVarNumber_ButtonNC.UseVisualStyleBackColor = True
+        '
+        'ZoomMax_DataVarNumber_ButtonNC
+        '
+        Me.panVarDash.Controls.Add(Me.ZoomMax_DataVarNumber_ButtonNC)
+        Me.ZoomMax_DataVarNumber_ButtonNC.Dock = System.Windows.Forms.DockStyle.Bottom
+        Me.ZoomMax_DataVarNumber_ButtonNC.Image = Global.Charting.ImageResources.Zoom_Plus_Red
+        Me.ZoomMax_DataVarNumber_ButtonNC.Name = "ZoomMax_DataVarNumber_ButtonNC"
+        Me.ZoomMax_DataVarNumber_ButtonNC.Size = New System.Drawing.Size(26, 26)
+        Me.ZoomMax_DataVarNumber_ButtonNC.TabIndex = 43
+        Me.ZoomMax_DataVarNumber_ButtonNC.UseVisualStyleBackColor = True
         '
         'panVarSelectTitle
         '
