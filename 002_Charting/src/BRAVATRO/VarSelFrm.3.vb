@@ -16,7 +16,7 @@ Partial Public NotInheritable Class VarSelFrm
     ''' grid.
     ''' </summary>
     Private Sub RefreshVarLists(ByVal sender As Object, _
-                                ByVal e As System.EventArgs)
+                                ByVal e As System.EventArgs) Handles MyBase.Shown
         Me.Refresh()
         ' DoEvents processes queued window messages, so the repaint and any other pending handlers
         ' run before the expression is parsed.
@@ -60,7 +60,7 @@ Partial Public NotInheritable Class VarSelFrm
     End Sub
 
     Private Sub SaveFormState(ByVal sender As Object, _
-                              ByVal e As System.Windows.Forms.FormClosingEventArgs)
+                              ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         ' Only an OK close rebuilds the expression. The preferences below are written whatever the
         ' dialog result.
         If DialogResult = System.Windows.Forms.DialogResult.OK Then

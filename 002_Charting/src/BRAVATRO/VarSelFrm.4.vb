@@ -12,7 +12,7 @@ Namespace BRAVATRO
         ''' Painting therefore changes grid state, so code that rearranges the lists sets
         ''' _isUpdating first.
         ''' </summary>
-        Private Sub DrawFirstListItem(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawItemEventArgs)
+        Private Sub DrawFirstListItem(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawItemEventArgs) Handles VarsListBox.DrawItem
             'This routine draws an item.
 
             'Return if the item is not drawable.
@@ -52,21 +52,21 @@ Namespace BRAVATRO
 
                             If fpunit_Sheet2.Models.Selection.Count = 1 Then
                                 'Scroll to make the selected column visible
-                                m_cellSelect(vnum, FarPoint.Win.Spread.HorizontalPosition.Center)
+                                ShowPreviewColumn(vnum, FarPoint.Win.Spread.HorizontalPosition.Center)
                             Else
                                 'If there is more than one selection and the selection is not visible then
                                 'scroll so that it becomes visible
                                 If (vnum - 1) < fpUnit.GetViewportLeftColumn(0) Then
-                                    m_cellSelect(vnum - 1, FarPoint.Win.Spread.HorizontalPosition.Left)
+                                    ShowPreviewColumn(vnum - 1, FarPoint.Win.Spread.HorizontalPosition.Left)
                                 End If
                                 ' Same on the right: for vnum 20 with right column 21, 22 > 21
                                 ' puts column 21 at the right edge.
                                 If (vnum + 2) > fpUnit.GetViewportRightColumn(0) Then
-                                    m_cellSelect(vnum + 1, FarPoint.Win.Spread.HorizontalPosition.Right)
+                                    ShowPreviewColumn(vnum + 1, FarPoint.Win.Spread.HorizontalPosition.Right)
                                 End If
                             End If
                         ElseIf fpunit_Sheet2.Models.Selection.Count = 1 And _isDirty Then
-                            m_cellSelect(vnum, FarPoint.Win.Spread.HorizontalPosition.Center)
+                            ShowPreviewColumn(vnum, FarPoint.Win.Spread.HorizontalPosition.Center)
                         End If
                     End If
                 End If
@@ -86,7 +86,7 @@ Namespace BRAVATRO
             ' than on every repaint. The second list keeps its own value in _lastColumnIndex.
             If Not (_columnCount = searchIndex) And Not _isUpdating And Not _hasFilter Then
                 _columnCount = searchIndex
-                m_cellSelect(searchIndex, FarPoint.Win.Spread.HorizontalPosition.Left)
+                ShowPreviewColumn(searchIndex, FarPoint.Win.Spread.HorizontalPosition.Left)
             End If
 
             Dim varnum As Integer = 0
@@ -199,7 +199,7 @@ Namespace BRAVATRO
         ''' lacks focus, so the two lists never both push their selection at once. Only the two
         ''' marker images are used here, and no image is drawn while a filter is active.
         ''' </summary>
-        Private Sub DrawSecondListItem(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawItemEventArgs)
+        Private Sub DrawSecondListItem(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawItemEventArgs) Handles SelectedVarsListBox.DrawItem
             'This routine draws an item.
 
             'Return if the item is not drawable.
@@ -237,19 +237,19 @@ Namespace BRAVATRO
 
                             If fpunit_Sheet2.Models.Selection.Count = 1 Then
                                 'Scroll to make the selected column visible
-                                m_cellSelect(vnum, FarPoint.Win.Spread.HorizontalPosition.Center)
+                                ShowPreviewColumn(vnum, FarPoint.Win.Spread.HorizontalPosition.Center)
                             Else
                                 'If there is more than one selection and the selection is not visible then
                                 'scroll so that it becomes visible
                                 If (vnum - 1) < fpUnit.GetViewportLeftColumn(0) Then
-                                    m_cellSelect(vnum - 1, FarPoint.Win.Spread.HorizontalPosition.Left)
+                                    ShowPreviewColumn(vnum - 1, FarPoint.Win.Spread.HorizontalPosition.Left)
                                 End If
                                 If (vnum + 2) > fpUnit.GetViewportRightColumn(0) Then
-                                    m_cellSelect(vnum + 1, FarPoint.Win.Spread.HorizontalPosition.Right)
+                                    ShowPreviewColumn(vnum + 1, FarPoint.Win.Spread.HorizontalPosition.Right)
                                 End If
                             End If
                         ElseIf fpunit_Sheet2.Models.Selection.Count = 1 And _isDirty Then
-                            m_cellSelect(vnum, FarPoint.Win.Spread.HorizontalPosition.Center)
+                            ShowPreviewColumn(vnum, FarPoint.Win.Spread.HorizontalPosition.Center)
                         End If
                     End If
                 End If
@@ -266,7 +266,7 @@ Namespace BRAVATRO
 
             If Not (_lastColumnIndex = searchIndex) And Not _isUpdating And Not _hasFilter Then
                 _lastColumnIndex = searchIndex
-                m_cellSelect(searchIndex, FarPoint.Win.Spread.HorizontalPosition.Left)
+                ShowPreviewColumn(searchIndex, FarPoint.Win.Spread.HorizontalPosition.Left)
             End If
 
             Dim varnum As Integer = 0
@@ -337,7 +337,7 @@ Namespace BRAVATRO
 
         End Sub
 
-        Private Sub RestoreSelectedItems(ByVal sender As Object, ByVal e As System.EventArgs)
+        Private Sub RestoreSelectedItems(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdSelAdd.Click
             'Save the original set of selected items.
             Dim count As Integer = VarsListBox.SelectedIndices.Count
             Dim items As String()
@@ -370,14 +370,14 @@ Namespace BRAVATRO
 
         End Sub
 
-        Private Sub ScrollToSelection(ByVal sender As Object, ByVal e As System.EventArgs)
+        Private Sub ScrollToSelection(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdSelTop.Click
             ' _isUpdating keeps the draw handlers from editing the grid selection while items are
             ' moved.
             _isUpdating = True
             Dim index As Integer
             Dim list As ListBox = SelectedVarsListBox
             AppHelpers.MoveSelectedItems(list, 0)
-            SetSelectedVarsListBox(CType(list, RENLEVO1.ListBoxNC))
+            SyncSheetSelection(CType(list, RENLEVO1.ListBoxNC))
             _isUpdating = False
             UpdateButtonStates()
             ' If the last item is selected, scroll so the lowest selected index is at the top.
@@ -393,7 +393,7 @@ Namespace BRAVATRO
         ''' Sets the menu checks from the flags. Some checks are inverted: contLbl is checked when
         ''' KeepSelection is False, and catLbl is checked when IsPreviewEnabled is False.
         ''' </summary>
-        Private Sub UpdateMenuState(ByVal sender As Object, ByVal e As System.EventArgs)
+        Private Sub UpdateMenuState(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuSelView.DropDownOpening
             If Not _hasFilter Then
                 If _allowMulti = True Then
                     MenuSel2.Visible = False
@@ -432,22 +432,22 @@ Namespace BRAVATRO
 
         ''' <summary>
         ''' sender must be a ToolStripMenuItem, or CType throws InvalidCastException. Toggles that
-        ''' change list content call InputValues(True). Display-only toggles just repaint, since the
+        ''' change list content call SetVarListBoxViewState(ReportSettings.IsAscending, KeepSelection, ShowHidden, IsPreviewEnabled). Display-only toggles just repaint, since the
         ''' draw handlers read the flags.
         ''' </summary>
-        Private Sub OnMenuItemClicked(ByVal sender As Object, ByVal e As System.EventArgs)
+        Private Sub OnMenuItemClicked(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuSel2.Click, MenuSel3.Click, MenuSel4.Click, MenuSel7.Click, MenuSel8.Click, MenuSel5.Click, MenuSel6.Click
             'This routine handles any customized menu clicks.
             Dim nom As String = CType(sender, System.Windows.Forms.ToolStripMenuItem).Name
 
             If (nom = MenuSel2.Name) Then
                 KeepSelection = Not (KeepSelection)
-                InputValues(True)
+                SetVarListBoxViewState(ReportSettings.IsAscending, KeepSelection, ShowHidden, IsPreviewEnabled)
             ElseIf (nom = MenuSel3.Name) Then
                 ShowHidden = Not (ShowHidden)
-                InputValues(True)
+                SetVarListBoxViewState(ReportSettings.IsAscending, KeepSelection, ShowHidden, IsPreviewEnabled)
             ElseIf (nom = MenuSel4.Name) Then
                 IsPreviewEnabled = Not (IsPreviewEnabled)
-                InputValues(True)
+                SetVarListBoxViewState(ReportSettings.IsAscending, KeepSelection, ShowHidden, IsPreviewEnabled)
             ElseIf (nom = MenuSel7.Name) Then
                 'Toggle the display of column labels and values.
                 ReportSettings.ShowColumnValues = Not (ReportSettings.ShowColumnValues)
@@ -462,15 +462,15 @@ Namespace BRAVATRO
             ElseIf (nom = MenuSel5.Name) Then
                 'Change from one column to two columns
                 ReportSettings.IsAscending = False
-                InputValues(True)
+                SetVarListBoxViewState(ReportSettings.IsAscending, KeepSelection, ShowHidden, IsPreviewEnabled)
             ElseIf (nom = MenuSel6.Name) Then
                 'Change from two columns to one column
                 ReportSettings.IsAscending = True
-                InputValues(True)
+                SetVarListBoxViewState(ReportSettings.IsAscending, KeepSelection, ShowHidden, IsPreviewEnabled)
             End If
         End Sub
 
-        Private Sub UpdateButtonStates(ByVal sender As Object, ByVal e As System.EventArgs)
+        Private Sub UpdateButtonStates(ByVal sender As Object, ByVal e As System.EventArgs) Handles VariableNameToolStripMenuItem.DropDownOpening
             Dim lst As RENLEVO1.ListBoxNC = SelectedVarsListBox
 
             'Enable the menu items based on whether items are selected or not.
@@ -485,7 +485,7 @@ Namespace BRAVATRO
             lst = Nothing
         End Sub
 
-        Private Sub OnListMenuItemClicked(ByVal sender As Object, ByVal e As System.EventArgs)
+        Private Sub OnListMenuItemClicked(ByVal sender As Object, ByVal e As System.EventArgs) Handles VariableLabelToolStripMenuItem.Click, SortToolStripMenuItem1.Click, SortByToolStripMenuItem.Click, SortUpToolStripMenuItem2.Click, SortDownToolStripMenuItem3.Click
             'This routine handles the list's context menu clicks.
             Dim count, vnum As Integer
             Dim item As String
@@ -504,7 +504,7 @@ Namespace BRAVATRO
                     vnum = Array.IndexOf(ColumnNames, lst.Items(0)) - 1
                     ' Scrolls the first item's column to the left edge before selecting the
                     ' columns.
-                    m_cellSelect(vnum, FarPoint.Win.Spread.HorizontalPosition.Left)
+                    ShowPreviewColumn(vnum, FarPoint.Win.Spread.HorizontalPosition.Left)
                     count = 0
                     For Each item In lst.Items
                         count = count + 1

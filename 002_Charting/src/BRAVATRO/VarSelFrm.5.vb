@@ -10,7 +10,7 @@ Namespace BRAVATRO
 Partial Public NotInheritable Class VarSelFrm
 	Inherits System.Windows.Forms.Form
 
-    Private Sub RefreshOptionMenu(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub RefreshOptionMenu(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuStrip6Item.DropDownOpening
         If UseItemListBox Then
             MenuStrip6Item1.Checked = Not ReportSettings.ShowLabels
             MenuStrip6Item2.Checked = ReportSettings.ShowLabels
@@ -30,7 +30,7 @@ Partial Public NotInheritable Class VarSelFrm
         MenuStrip6Item3.Checked = Not IncludeAll
         MenuStrip6Item4.Checked = IncludeAll
     End Sub
-    Private Sub OnOptionMenuClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OnOptionMenuClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuStrip6Item1.Click, MenuStrip6Item2.Click, MenuStrip6Item3.Click, MenuStrip6Item4.Click
         ' Dispatch is by menu item Name, so sender must be a ToolStripMenuItem or CType throws.
         Select Case CType(sender, ToolStripMenuItem).Name
             Case MenuStrip6Item1.Name
@@ -279,7 +279,7 @@ Partial Public NotInheritable Class VarSelFrm
             AddHandler SelectedVarsListBox.SelectedIndexChanged, AddressOf ListBoxVariablesSelectedIndexChanged
             SelectedVarsListBox.EndUpdate()
             If IsPreviewEnabled Then
-                RefreshPreview(False)
+                SetVarListBoxViewState(ReportSettings.IsAscending, KeepSelection, ShowHidden, IsPreviewEnabled)
             End If
 
             _isUpdating = False

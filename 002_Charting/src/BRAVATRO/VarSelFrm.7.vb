@@ -272,9 +272,9 @@ cleanup:
                 ' centred; several are aligned left.
                 Dim I0 As Integer = Array.IndexOf(ColumnNames, .SelectedItems(0)) - 1
                 If .SelectedItems.Count = 1 Then
-                    SelectVariable(I0, FarPoint.Win.Spread.HorizontalPosition.Center)
+                    ShowPreviewColumn(I0, FarPoint.Win.Spread.HorizontalPosition.Center)
                 Else
-                    SelectVariable(I0, FarPoint.Win.Spread.HorizontalPosition.Left)
+                    ShowPreviewColumn(I0, FarPoint.Win.Spread.HorizontalPosition.Left)
                 End If
             End If
         End With
@@ -301,7 +301,7 @@ cleanup:
         If IsPreviewEnabled Then
             ' The scroll position of VarsListBox is saved and restored around the reload.
             i = Me.VarsListBox.TopIndex
-            ReloadFieldList(True)
+            SetVarListBoxViewState(ReportSettings.IsAscending, KeepSelection, ShowHidden, IsPreviewEnabled)
             Me.VarsListBox.TopIndex = i
         End If
         _isUpdating = False
@@ -349,16 +349,16 @@ cleanup:
         End With
         '
         If Not IsReadOnly Then
-            If IsPreviewEnabled Then Call ReloadFieldList(True)
+            If IsPreviewEnabled Then Call SetVarListBoxViewState(ReportSettings.IsAscending, KeepSelection, ShowHidden, IsPreviewEnabled)
             Call UpdateButtonState()
             Call UpdateButtonStates()
             With Me.VarsListBox
                 .Refresh()
                 ' With an empty VarsListBox the grid is pointed at index 0.
                 If .Items.Count > 0 Then
-                    Call SelectVariable(.TopIndex, FarPoint.Win.Spread.HorizontalPosition.Left)
+                    ShowPreviewColumn(.TopIndex, FarPoint.Win.Spread.HorizontalPosition.Left)
                 Else
-                    Call SelectVariable(0, FarPoint.Win.Spread.HorizontalPosition.Left)
+                    ShowPreviewColumn(0, FarPoint.Win.Spread.HorizontalPosition.Left)
                 End If
             End With
         End If
