@@ -104,39 +104,39 @@ Partial Public NotInheritable Class VarSelFrm
             .OperationMode = OperationMode.ReadOnly
             .DefaultStyle.BackColor = System.Drawing.Color.WhiteSmoke
             .RowCount = DefaultRowCount
-            CType(.Rows.Default, Row).Height = CType(AppContext.ChartFormFactory.CurrCItems.ECData.Rows.Default, Row).Height
+            CType(.Rows.Default, Row).Height = CType(AppContext.ChartFormFactory.GetMainForm().DataSheet.Rows.Default, Row).Height
             ' Now size the row headers (which appear at the extreme left (that's "column 0")).
-            .RowHeader.DefaultStyle.Renderer = AppContext.ChartFormFactory.CurrCItems.ECRHR2
-            .RowHeader.Columns(0).Font = New Font(AppContext.ChartFormFactory.CurrCItems.ECEditor1.Font, FontStyle.Regular)
-            .RowHeader.Columns(0).Width = CSng(AppContext.ChartFormFactory.CurrCItems.FindRowLabelWidth())
+            .RowHeader.DefaultStyle.Renderer = AppContext.ChartFormFactory.GetMainForm().ECRHR2
+            .RowHeader.Columns(0).Font = New Font(AppContext.ChartFormFactory.GetMainForm().FpSpread1.Font, FontStyle.Regular)
+            .RowHeader.Columns(0).Width = CSng(AppContext.ChartFormFactory.GetMainForm().FindRowLabelWidth())
 
             ' Now let's set the columns, one by one.
             .ColumnCount = _variableCount
-            CType(.Columns.Default, Column).Width = CType(AppContext.ChartFormFactory.CurrCItems.ECData.Columns.Default, Column).Width
+            CType(.Columns.Default, Column).Width = CType(AppContext.ChartFormFactory.GetMainForm().DataSheet.Columns.Default, Column).Width
 
             ' Header row 0 holds the 1-based column number and row 1 the variable name; row 0 can
             ' be hidden by ShowColumnNumbers.
             .ColumnHeader.RowCount = 2
-            .ColumnHeader.Rows(0).Height = AppContext.ChartFormFactory.CurrCItems.ECData.ColumnHeader.Rows(0).Height
-            .ColumnHeader.Rows(0).Font = New Font(AppContext.ChartFormFactory.CurrCItems.ECData.ColumnHeader.Rows(0).Font, FontStyle.Regular)
+            .ColumnHeader.Rows(0).Height = AppContext.ChartFormFactory.GetMainForm().DataSheet.ColumnHeader.Rows(0).Height
+            .ColumnHeader.Rows(0).Font = New Font(AppContext.ChartFormFactory.GetMainForm().DataSheet.ColumnHeader.Rows(0).Font, FontStyle.Regular)
             .ColumnHeader.Rows(0).HorizontalAlignment = CellHorizontalAlignment.Center
             .ColumnHeader.Rows(0).Visible = ReportSettings.ShowColumnNumbers
 
-            .ColumnHeader.Rows(1).Height = AppContext.ChartFormFactory.CurrCItems.ECData.ColumnHeader.Rows(0).Height
-            .ColumnHeader.Rows(1).Font = AppContext.ChartFormFactory.CurrCItems.ECData.ColumnHeader.Rows(0).Font
-            .ColumnHeader.DefaultStyle.Renderer = AppContext.ChartFormFactory.CurrCItems.ECRHR2
-            .ColumnHeader.DefaultStyle.HorizontalAlignment = AppContext.ChartFormFactory.CurrCItems.ECData.ColumnHeader.DefaultStyle.HorizontalAlignment
-            .DefaultStyle.VerticalAlignment = AppContext.ChartFormFactory.CurrCItems.ECData.DefaultStyle.VerticalAlignment
-            .SelectionPolicy = AppContext.ChartFormFactory.CurrCItems.ECData.SelectionPolicy
-            .DefaultStyle.Font = AppContext.ChartFormFactory.CurrCItems.ECData.DefaultStyle.Font
-            .DefaultStyle.ForeColor = AppContext.ChartFormFactory.CurrCItems.ECData.DefaultStyle.ForeColor
+            .ColumnHeader.Rows(1).Height = AppContext.ChartFormFactory.GetMainForm().DataSheet.ColumnHeader.Rows(0).Height
+            .ColumnHeader.Rows(1).Font = AppContext.ChartFormFactory.GetMainForm().DataSheet.ColumnHeader.Rows(0).Font
+            .ColumnHeader.DefaultStyle.Renderer = AppContext.ChartFormFactory.GetMainForm().ECRHR2
+            .ColumnHeader.DefaultStyle.HorizontalAlignment = AppContext.ChartFormFactory.GetMainForm().DataSheet.ColumnHeader.DefaultStyle.HorizontalAlignment
+            .DefaultStyle.VerticalAlignment = AppContext.ChartFormFactory.GetMainForm().DataSheet.DefaultStyle.VerticalAlignment
+            .SelectionPolicy = AppContext.ChartFormFactory.GetMainForm().DataSheet.SelectionPolicy
+            .DefaultStyle.Font = AppContext.ChartFormFactory.GetMainForm().DataSheet.DefaultStyle.Font
+            .DefaultStyle.ForeColor = AppContext.ChartFormFactory.GetMainForm().DataSheet.DefaultStyle.ForeColor
             ' ItemValues and data columns are 1-based, sheet columns 0-based, so variable Col
             ' lands in sheet column Col - 1.
             For Col = 1 To _variableCount
                 ApplyColumnType(Col)
                 .SetColumnLabel(0, Col - 1, CStr(Col))
                 .SetColumnLabel(1, Col - 1, Trim(ItemValues(Col)))
-                .SetColumnWidth((Col - 1), MathHelper.CalcColWidth(CInt(AppContext.ChartFormFactory.CurrCItems.ECData.Columns(Col - 1).Width), HighlightTone))
+                .SetColumnWidth((Col - 1), MathHelper.CalcColWidth(CInt(AppContext.ChartFormFactory.GetMainForm().DataSheet.Columns(Col - 1).Width), HighlightTone))
                 .Columns(Col - 1).Locked = True
             Next
 
@@ -145,7 +145,7 @@ Partial Public NotInheritable Class VarSelFrm
                 ' Let's lay down a whole grid of numbers
                 ColLen = ExportHelpers.FindLastFilledRow(J, DefaultRowCount)
                 For CurRow = 1 To ColLen
-                    .SetValue(CurRow - 1, J - 1, ExportHelpers.GetCellValue(AppContext.ChartFormFactory.CurrCItems.ECData, CurRow, J))
+                    .SetValue(CurRow - 1, J - 1, ExportHelpers.GetCellValue(AppContext.ChartFormFactory.GetMainForm().DataSheet, CurRow, J))
                 Next
             Next
         End With
@@ -158,15 +158,15 @@ Partial Public NotInheritable Class VarSelFrm
             Case ValueModule.DataKind.Ascending2
                 Dim CellType As New ValueModule.ComboCellType(cellLabel, CurrCol)
                 fpunit_Sheet2.Columns(CurrCol - 1).CellType = CellType
-                fpunit_Sheet2.Columns(CurrCol - 1).Editor = AppContext.ChartFormFactory.CurrCItems.ComboEditor
+                fpunit_Sheet2.Columns(CurrCol - 1).Editor = AppContext.ChartFormFactory.GetMainForm().ComboEditor
             Case ValueModule.DataKind.Text2
                 Dim CellType As New ImportSettings.ImportState(CurrCol)
                 fpunit_Sheet2.Columns(CurrCol - 1).CellType = CellType
-                fpunit_Sheet2.Columns(CurrCol - 1).Editor = AppContext.ChartFormFactory.CurrCItems.TextEditor
+                fpunit_Sheet2.Columns(CurrCol - 1).Editor = AppContext.ChartFormFactory.GetMainForm().TextEditor
             Case ValueModule.DataKind.Date2
                 Dim CellType As New ImportSettings.CheckCellType(cellLabel, CurrCol)
                 fpunit_Sheet2.Columns(CurrCol - 1).CellType = CellType
-                fpunit_Sheet2.Columns(CurrCol - 1).Editor = AppContext.ChartFormFactory.CurrCItems.CheckEditor
+                fpunit_Sheet2.Columns(CurrCol - 1).Editor = AppContext.ChartFormFactory.GetMainForm().CheckEditor
         End Select
 
     End Sub
