@@ -9,24 +9,23 @@ Namespace BRAVATRO
 Partial Public NotInheritable Class ValueLabelFrm
 	Inherits System.Windows.Forms.Form
 
-    Friend WithEvents FpSpread1 As FarPoint.Win.Spread.FpSpread
 
     Private Sub MoveTabPageControls()
         Dim p As TabPage
-        For Each p In TabControl1.TabPages
+        For Each p In SourceTabControl.TabPages
             For Each ctl As Control In p.Controls
-                ' Moved controls start hidden in Panel2.
+                ' Moved controls start hidden in ControlsBackPanel.
                 ctl.Visible = False
-                Panel2.Controls.Add(ctl)
+                ControlsBackPanel.Controls.Add(ctl)
             Next
         Next
-        Panel1.SendToBack()
-        Panel1.Visible = True
+        ValueLabelTypePanel.SendToBack()
+        ValueLabelTypePanel.Visible = True
     End Sub
 
 	Private Sub ConfigureSpread()
 		
-		With Me.FpSpread1
+		With Me.SpreadControl
 			
 			.AllowCellOverflow = False
 			.HorizontalScrollBarPolicy = ScrollBarPolicy.AsNeeded
@@ -48,23 +47,23 @@ Partial Public NotInheritable Class ValueLabelFrm
 			.SuspendAnimations = True
 		End With
 
-		With Me.FpSpread1_Sheet1
+		With Me.SpreadSheet
             ' The grid has a fixed 500 rows, so at most 500 code/label pairs can be entered.
             .RowCount = 500
             .ColumnCount = 2
 
             .Rows.Default.Height = DpiScaler.ScaleHeight(22)
             .ColumnHeader.Rows(0).Height = DpiScaler.ScaleHeight(25)
-            .ColumnHeader.Rows(0).Font = New Font(Me.FpSpread1.Font, FontStyle.Bold)
+            .ColumnHeader.Rows(0).Font = New Font(Me.SpreadControl.Font, FontStyle.Bold)
 
             'Code level
             .SetColumnLabel(0, 0, StringTable2.GetText(318728))
             ' The code column gets a third of the visible width and the label column the rest; for
             ' example, a 600-pixel viewport gives 200 and 400.
-            .SetColumnWidth(0, 1 / 3 * Me.FpSpread1.GetViewportRectangle(0, 0).Width)
+            .SetColumnWidth(0, 1 / 3 * Me.SpreadControl.GetViewportRectangle(0, 0).Width)
 
             .SetColumnLabel(0, 1, StringTable2.GetText(260853))
-            .SetColumnWidth(1, Me.FpSpread1.GetViewportRectangle(0, 0).Width - .Columns(0).Width)
+            .SetColumnWidth(1, Me.SpreadControl.GetViewportRectangle(0, 0).Width - .Columns(0).Width)
 
             .DefaultStyle.VerticalAlignment = CellVerticalAlignment.Center
 
@@ -80,99 +79,99 @@ Partial Public NotInheritable Class ValueLabelFrm
             .AutoUpdateNotes = False
             .DefaultStyle.CellType = Charting.AppContext.ChartFormFactory.GetMainForm().SpreadCellType
         End With
-        ExportHelpers.ConfigureKeyBindings(Me.FpSpread1, False)
+        ExportHelpers.ConfigureKeyBindings(Me.SpreadControl, False)
 		
 	End Sub
 	
     Private Sub OnFormLoad(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         If ReportSettings.PlatformFlags.ScaleForDpi Then
             DpiScaler.ResizeForm(Me, False)
-            Me.Button1.Image = DpiScaler.ResizeImage(Me.Button1.Image, 1.0, True)
+            Me.VideoButton.Image = DpiScaler.ResizeImage(Me.VideoButton.Image, 1.0, True)
             Me.OKButton.Top = Me.OKButton.Top - 1
             Me.CancelButton.Top = Me.CancelButton.Top - 1
-            Me.cmdPrint.Top = Me.cmdPrint.Top - 1
-            Me.ButtonNC2.Top = Me.ButtonNC2.Top - 1
-            Me.ButtonNC1.Top = Me.ButtonNC1.Top - 1
-            Me.HelpNC.Top = Me.HelpNC.Top - 1
+            Me.EditFileButton.Top = Me.EditFileButton.Top - 1
+            Me.SaveAsListButton.Top = Me.SaveAsListButton.Top - 1
+            Me.InsertValuesButton.Top = Me.InsertValuesButton.Top - 1
+            Me.ImportListButton2.Top = Me.ImportListButton2.Top - 1
         End If
         ' The skin is applied before ConfigureSpread, so the renderers and styles set there are
         ' not replaced by it.
-        FpSpread1.Skin = Charting.AppContext.ChartFormFactory.GetMainForm().ActiveSpread().Skin
+        SpreadControl.Skin = Charting.AppContext.ChartFormFactory.GetMainForm().ActiveSpread().Skin
         ConfigureSpread()
     End Sub
 
-    Private Sub OnEditMenuClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub OnEditMenuClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MenuCut.Click, MenuCopy.Click, MenuPaste.Click, MenuDelete.Click, MenuUndo.Click, MenuRedo.Click
         Dim cancel As Boolean
         Dim SpreadEdit As GeneralEditor
         Dim UndoFrmt As ClipboardCutUndoAction
         Dim UndoC As ClipboardPasteUndoAction
         Dim UndoF As Charting.ClipboardUndoAction
         ' While a cell is being edited, these commands act on the editor's text, not on cells.
-        If Me.FpSpread1.EditMode Then
-            SpreadEdit = Me.FpSpread1.EditingControl
+        If Me.SpreadControl.EditMode Then
+            SpreadEdit = Me.SpreadControl.EditingControl
             Select Case CType(eventSender, ToolStripMenuItem).Name
-                Case Me.SpreadCut1.Name
+                Case Me.MenuCut.Name
                     SpreadEdit.Cut()
-                Case Me.SpreadCopy1.Name
+                Case Me.MenuCopy.Name
                     SpreadEdit.Copy()
-                Case Me.SpreadPaste1.Name
+                Case Me.MenuPaste.Name
                     SpreadEdit.Paste()
-                Case Me.UndoItem.Name
+                Case Me.MenuUndo.Name
                     SpreadEdit.Undo()
                     ' The editor undo is treated as single-step, so the item is disabled after one
                     ' use.
-                    Me.UndoItem.Enabled = False
+                    Me.MenuUndo.Enabled = False
             End Select
         Else
             ' Cut, paste and clear go through the UndoManager so they can be undone. Copy changes
             ' no cells and needs no undo action.
             Select Case CType(eventSender, ToolStripMenuItem).Name
-                Case Me.SpreadCut1.Name
+                Case Me.MenuCut.Name
                     UndoFrmt = New ClipboardCutUndoAction
-                    cancel = Me.FpSpread1.UndoManager.PerformUndoAction(UndoFrmt)
-                Case Me.SpreadCopy1.Name
-                    Me.FpSpread1_Sheet1.ClipboardCopy()
-                Case Me.SpreadPaste1.Name
+                    cancel = Me.SpreadControl.UndoManager.PerformUndoAction(UndoFrmt)
+                Case Me.MenuCopy.Name
+                    Me.SpreadSheet.ClipboardCopy()
+                Case Me.MenuPaste.Name
                     UndoC = New ClipboardPasteUndoAction
-                    cancel = Me.FpSpread1.UndoManager.PerformUndoAction(UndoC)
-                Case Me.ClearMI.Name
+                    cancel = Me.SpreadControl.UndoManager.PerformUndoAction(UndoC)
+                Case Me.MenuDelete.Name
                     UndoF = New Charting.ClipboardUndoAction
-                    cancel = Me.FpSpread1.UndoManager.PerformUndoAction(UndoF)
-                Case Me.UndoItem.Name
-                    cancel = Me.FpSpread1.UndoManager.Undo()
-                Case Me.RedoItem.Name
-                    cancel = Me.FpSpread1.UndoManager.Redo()
+                    cancel = Me.SpreadControl.UndoManager.PerformUndoAction(UndoF)
+                Case Me.MenuUndo.Name
+                    cancel = Me.SpreadControl.UndoManager.Undo()
+                Case Me.MenuRedo.Name
+                    cancel = Me.SpreadControl.UndoManager.Redo()
             End Select
         End If
 
     End Sub
 	
-    Private Sub OnContextMenuOpening(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs)
+    Private Sub OnContextMenuOpening(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles EditContextMenu.Opening
         ' In edit mode, Redo and Clear are hidden because only the editor's own undo applies.
-        If Me.FpSpread1.EditMode Then
-            Me.RedoItem.Visible = False
-            Me.UndoItem.Text = StringTable2.GetText(261174)
-            Me.ClearMI.Visible = False
-            Me.toolStripSeparator10.Visible = False
+        If Me.SpreadControl.EditMode Then
+            Me.MenuRedo.Visible = False
+            Me.MenuUndo.Text = StringTable2.GetText(261174)
+            Me.MenuDelete.Visible = False
+            Me.ContextMenuSeparator1.Visible = False
         Else
-            Me.ClearMI.Visible = True
-            Me.RedoItem.Visible = True
-            Me.toolStripSeparator10.Visible = True
-            Me.UndoItem.Text = StringTable2.GetText(120213)
-            If Me.FpSpread1.UndoManager.CanUndo Then
-                Me.UndoItem.Enabled = True
+            Me.MenuDelete.Visible = True
+            Me.MenuRedo.Visible = True
+            Me.ContextMenuSeparator1.Visible = True
+            Me.MenuUndo.Text = StringTable2.GetText(120213)
+            If Me.SpreadControl.UndoManager.CanUndo Then
+                Me.MenuUndo.Enabled = True
             Else
-                Me.UndoItem.Enabled = False
+                Me.MenuUndo.Enabled = False
             End If
-            If Me.FpSpread1.UndoManager.CanRedo Then
-                Me.RedoItem.Enabled = True
+            If Me.SpreadControl.UndoManager.CanRedo Then
+                Me.MenuRedo.Enabled = True
             Else
-                Me.RedoItem.Enabled = False
+                Me.MenuRedo.Enabled = False
             End If
         End If
 
     End Sub
-    Private Sub OnOkClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub OnOkClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles OkButton.Click
         Dim RetVal As Boolean
 
         ' DialogResult is set before Close, so the caller sees OK.
@@ -188,8 +187,8 @@ Partial Public NotInheritable Class ValueLabelFrm
                     NewLabel = BuildValueLabelString()
 
                 Case ImportSettings.LabelSource.ListColumn
-                    If Charting.AppContext.ChartFormFactory.GetMainForm().VarList2.VarCount >= 1 And Me.ListBox1.SelectedIndex >= 1 Then
-                        NewLabel = StringTable2.GetText(175446) & Charting.AppContext.ChartFormFactory.GetMainForm().VarList2.Vars(Me.ListBox1.SelectedIndex).Name & StringTable2.GetText(36886)
+                    If Charting.AppContext.ChartFormFactory.GetMainForm().VarList2.VarCount >= 1 And Me.ListNamesBox.SelectedIndex >= 1 Then
+                        NewLabel = StringTable2.GetText(175446) & Charting.AppContext.ChartFormFactory.GetMainForm().VarList2.Vars(Me.ListNamesBox.SelectedIndex).Name & StringTable2.GetText(36886)
                     Else
                         ' An empty label removes any value label from the column.
                         NewLabel = ""
@@ -198,9 +197,9 @@ Partial Public NotInheritable Class ValueLabelFrm
                 Case ImportSettings.LabelSource.FileSource
                     ' A blank or all-space name also results in an empty label.
                     If Trim(_currentLabelName) <> "" Then
-                        ' With RadioButton2 checked, the quoted form from VLs_To_String is used
+                        ' With FileNameOnlyRadio checked, the quoted form from VLs_To_String is used
                         ' instead of the name as typed.
-                        If RadioButton2.Checked Then
+                        If FileNameOnlyRadio.Checked Then
                             FileHelpers.VLs_To_String(_currentLabelName, VLs_VarName, VLs_VarName_Quoted)
                             NewLabel = StringTable2.GetText(280113) & VLs_VarName_Quoted & StringTable2.GetText(36886) 'provide it in quotes even if user entered info in quotes
                         Else
@@ -228,36 +227,36 @@ Partial Public NotInheritable Class ValueLabelFrm
     End Sub
 	
 	
-	Private Sub OnInputModeChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+	Private Sub OnInputModeChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListRadio.CheckedChanged, NamedListRadio.CheckedChanged, FileRadio.CheckedChanged
         If CType(sender, System.Windows.Forms.RadioButton).Checked Then
             Select Case CType(sender, System.Windows.Forms.RadioButton).Name
-                Case Me.RadioButton1.Name
+                Case Me.ListRadio.Name
                     SetScreenInputState(0)
                     _inputKind = ImportSettings.LabelSource.NamedList
-                    FillSpreadFromList(_valueLabelList)
+                    PutListOnSheet(_valueLabelList)
 
-                Case Me.RadioButton3.Name
+                Case Me.NamedListRadio.Name
                     SetScreenInputState(1)
                     _inputKind = ImportSettings.LabelSource.ListColumn
-                    ' Index 0 of ListBox1 is never used as a source column. The same index is used
+                    ' Index 0 of ListNamesBox is never used as a source column. The same index is used
                     ' directly into VarList2.Vars.
-                    If Charting.AppContext.ChartFormFactory.GetMainForm().VarList2.VarCount >= 1 And Me.ListBox1.SelectedIndex >= 1 Then
-                        FillSpreadFromList(Charting.AppContext.ChartFormFactory.GetMainForm().VarList2.Vars(Me.ListBox1.SelectedIndex))
-                        Label13.Text = StringTable2.GetText(275789) & FormatHelpers.StripQuotes(CStr(Me.ListBox1.SelectedItem), False) & StringTable2.GetText(318739)
+                    If Charting.AppContext.ChartFormFactory.GetMainForm().VarList2.VarCount >= 1 And Me.ListNamesBox.SelectedIndex >= 1 Then
+                        PutListOnSheet(Charting.AppContext.ChartFormFactory.GetMainForm().VarList2.Vars(Me.ListNamesBox.SelectedIndex))
+                        ListLabel.Text = StringTable2.GetText(275789) & FormatHelpers.StripQuotes(CStr(Me.ListNamesBox.SelectedItem), False) & StringTable2.GetText(318739)
                     Else
-                        Label13.Text = StringTable2.GetText(317775)
+                        ListLabel.Text = StringTable2.GetText(317775)
                         ' With no usable column, the grid is cleared rather than left showing the
                         ' previous source's labels.
-                        Me.FpSpread1_Sheet1.ClearRange(0, 0, Me.FpSpread1_Sheet1.RowCount, Me.FpSpread1_Sheet1.ColumnCount, True)
+                        Me.SpreadSheet.ClearRange(0, 0, Me.SpreadSheet.RowCount, Me.SpreadSheet.ColumnCount, True)
                     End If
                     UpdateButtonsEnabled()
 
-                Case Me.RadioButton4.Name
+                Case Me.FileRadio.Name
                     SetScreenInputState(2)
                     _inputKind = ImportSettings.LabelSource.FileSource
             End Select
 
-        ElseIf CType(sender, System.Windows.Forms.RadioButton).Name = Me.RadioButton1.Name Then
+        ElseIf CType(sender, System.Windows.Forms.RadioButton).Name = Me.ListRadio.Name Then
             ReadSheetIntoLabelList(_valueLabelList)
         End If
 
@@ -271,20 +270,20 @@ Partial Public NotInheritable Class ValueLabelFrm
     Protected Overrides Function ProcessCmdKey(ByRef msg As System.Windows.Forms.Message, ByVal keyData As System.Windows.Forms.Keys) As Boolean
         Select Case keyData
             Case Keys.Tab
-                If Me.FpSpread1.Focused Then
-                    Me.TextBox1.Focus()
+                If Me.SpreadControl.Focused Then
+                    Me.OkButton.Focus()
                     Return (True)
                 End If
             ' Only exact Shift+Tab matches; other modifier combinations fall through to the base
             ' handling.
             Case Keys.Shift Or Keys.Tab
-                If Me.FpSpread1.Focused Then
-                    If Me.RadioButton3.Checked Then
-                        Me.RadioButton3.Focus()
-                    ElseIf Me.RadioButton1.Checked Then
-                        Me.RadioButton1.Focus()
-                    ElseIf Me.RadioButton4.Checked Then
-                        Me.RadioButton4.Focus()
+                If Me.SpreadControl.Focused Then
+                    If Me.NamedListRadio.Checked Then
+                        Me.NamedListRadio.Focus()
+                    ElseIf Me.ListRadio.Checked Then
+                        Me.ListRadio.Focus()
+                    ElseIf Me.FileRadio.Checked Then
+                        Me.FileRadio.Focus()
                     End If
                     Return True
                 End If
@@ -292,7 +291,7 @@ Partial Public NotInheritable Class ValueLabelFrm
         Return MyBase.ProcessCmdKey(msg, keyData)
     End Function
 
-	Private Sub OnApplyClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub OnApplyClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles InsertValuesButton.Click
         Dim GetUserChoice As Boolean
         Dim ImmediateChoice As Integer
         Dim LocalChoice As String
@@ -301,7 +300,7 @@ Partial Public NotInheritable Class ValueLabelFrm
         ImmediateChoice = _currentIndex
         ' The overwrite prompt appears only when the grid already holds data in either column. An
         ' empty grid is replaced without asking.
-        If ExportHelpers.GetMaxNonEmptyRowExtent(Me.FpSpread1_Sheet1, 0, 1) > 0 Then
+        If ExportHelpers.GetMaxNonEmptyRowExtent(Me.SpreadSheet, 0, 1) > 0 Then
             If MessageBox.Show(StringTable2.GetText(318742), StringTable2.GetText(314869), MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) <> Windows.Forms.DialogResult.Yes Then
                 GetUserChoice = False
             End If

@@ -5,11 +5,11 @@ Partial Public NotInheritable Class ValueLabelFrm
     Inherits System.Windows.Forms.Form
 
 
-    Private Sub LoadLabelsClick(sender As System.Object, e As System.EventArgs)
+    Private Sub LoadLabelsClick(sender As System.Object, e As System.EventArgs) Handles ImportListButton.Click, ImportListButton2.Click
         Dim Proceed = True
         ' The user is asked to confirm only when the sheet already holds data. An empty sheet is
         ' loaded without a prompt.
-        If ExportHelpers.GetMaxNonEmptyRowExtent(DataSheet(), 0, 1) > 0 Then
+        If ExportHelpers.GetMaxNonEmptyRowExtent(SpreadSheet, 0, 1) > 0 Then
             Proceed = (MessageBox.Show(StringTable2.GetText(319091), StringTable2.GetText(314869), MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = Windows.Forms.DialogResult.Yes)
         End If
         If Proceed Then
@@ -32,15 +32,15 @@ Partial Public NotInheritable Class ValueLabelFrm
                         Line = LabelFile.ReadLine()
                         Num = LineParser.GetColumnCount(Line, StringTable2.GetText(171779), words)
                         If Num >= 2 Then
-                            If row = 0 Then DataSheet().ClearRange(0, 0, DataSheet().NonEmptyRowCount, 2, True)
+                            If row = 0 Then SpreadSheet.ClearRange(0, 0, SpreadSheet.NonEmptyRowCount, 2, True)
                             row = row + 1
                             ' Rows are added 500 at a time when a value would fall past the last
                             ' row. Data starts at row 1.
-                            If row > DataSheet().RowCount Then DataSheet().RowCount += 500
+                            If row > SpreadSheet.RowCount Then SpreadSheet.RowCount += 500
                             ' The split fields are read from index 1, and only the first two
                             ' columns are kept.
-                            ExportHelpers.SetCellValueSafe(DataSheet(), row, 1, words(1))
-                            ExportHelpers.SetCellValueSafe(DataSheet(), row, 2, words(2))
+                            ExportHelpers.SetCellValueSafe(SpreadSheet, row, 1, words(1))
+                            ExportHelpers.SetCellValueSafe(SpreadSheet, row, 2, words(2))
                         End If
                     Loop
                 End If
@@ -53,7 +53,7 @@ Partial Public NotInheritable Class ValueLabelFrm
     End Sub
 
 
-    Private Sub AddLabelClick(sender As System.Object, e As System.EventArgs)
+    Private Sub AddLabelClick(sender As System.Object, e As System.EventArgs) Handles SaveAsListButton.Click
         Dim GrdF As GridForm = AppContext.ChartFormFactory.ActiveForm()
         Dim name As String = LabelHelpers.NewLabelName()
         If EditNameDescFrm.DoEdit(name, StringTable2.GetText(319331), StringTable2.GetText(319352), Me) = System.Windows.Forms.DialogResult.OK Then
@@ -62,19 +62,19 @@ Partial Public NotInheritable Class ValueLabelFrm
                 ' AddValueLabelList places the new list at index Cnt, so the sheet contents are
                 ' copied into that last entry.
                 ReadSheetIntoLabelList(GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt))
-                Dim Item As Integer = LabelListBox.Items.Add(GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt).Name)
+                Dim Item As Integer = ListNamesBox.Items.Add(GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt).Name)
             Else
                 Dim d = MessageBox.Show(StringTable2.GetText(319379), StringTable2.GetText(319537), MessageBoxButtons.OK, MessageBoxIcon.Error)
-                CancelBut.PerformClick()
+                CancelButton.PerformClick()
             End If
         End If
     End Sub
 
 
-    Private Sub DeleteLabelClick(sender As System.Object, e As System.EventArgs)
+    Private Sub DeleteLabelClick(sender As System.Object, e As System.EventArgs) Handles DeleteListButton.Click
         Dim GrdF As GridForm = AppContext.ChartFormFactory.ActiveForm()
         Dim MyResponse As System.Windows.Forms.DialogResult
-        Dim Pos As Integer = LabelListBox.SelectedIndex + _arrayBase
+        Dim Pos As Integer = ListNamesBox.SelectedIndex + _arrayBase
         Dim count As Integer
         Dim varnames(0) As String
         Dim Msg As String
@@ -129,19 +129,19 @@ Partial Public NotInheritable Class ValueLabelFrm
             End If
             ' The list box is updated only after the array has shrunk, so list positions and array
             ' positions line up again.
-            LabelListBox.Items.RemoveAt(Pos - _arrayBase)
-            LabelListBox.SelectedIndex = NewPos - _arrayBase
+            ListNamesBox.Items.RemoveAt(Pos - _arrayBase)
+            ListNamesBox.SelectedIndex = NewPos - _arrayBase
             UpdateButtonsEnabled()
             GrdF.WorkbookState.Modified = True
         End If
     End Sub
 
 
-    Private Sub DuplicateLabelClick(sender As System.Object, e As System.EventArgs)
+    Private Sub DuplicateLabelClick(sender As System.Object, e As System.EventArgs) Handles DuplicateListButton.Click
         Dim GrdF As GridForm = AppContext.ChartFormFactory.ActiveForm()
         Dim name As String
         Dim J As Integer = 1
-        Dim Pos As Integer = LabelListBox.SelectedIndex + _arrayBase
+        Dim Pos As Integer = ListNamesBox.SelectedIndex + _arrayBase
         ' The array grows by one, and a clone of the selected list goes into the new last slot
         ' before its name is chosen.
         GrdF.WorkbookState.Cnt = GrdF.WorkbookState.Cnt + 1
@@ -155,13 +155,13 @@ Partial Public NotInheritable Class ValueLabelFrm
             J = J + 1
         Loop
         GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt).Name = name
-        Dim Item = LabelListBox.Items.Add(GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt).Name)
+        Dim Item = ListNamesBox.Items.Add(GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt).Name)
         GrdF.WorkbookState.Modified = True
     End Sub
 
 
-    Private Sub EditLabelClick(sender As System.Object, e As System.EventArgs)
-        Dim Pos As Integer = LabelListBox.SelectedIndex + _arrayBase
+    Private Sub EditLabelClick(sender As System.Object, e As System.EventArgs) Handles RenameListButton.Click
+        Dim Pos As Integer = ListNamesBox.SelectedIndex + _arrayBase
         Dim MyResponse As System.Windows.Forms.DialogResult
         With AppContext.ChartFormFactory.ActiveForm().WorkbookState.Labels(Pos)
             Dim Name As String = .Name
@@ -209,7 +209,7 @@ Partial Public NotInheritable Class ValueLabelFrm
 
                         If Not LabelHelpers.LabelNameExists(Pos, Name) Then
                             .Name = Name
-                            LabelListBox.Items(Pos - _arrayBase) = .Name
+                            ListNamesBox.Items(Pos - _arrayBase) = .Name
                             AppContext.ChartFormFactory.ActiveForm().WorkbookState.Modified = True
                             Exit Do
                         End If
@@ -225,7 +225,7 @@ Partial Public NotInheritable Class ValueLabelFrm
     End Sub
 
 
-    Private Sub InsertLabelClick(sender As System.Object, e As System.EventArgs)
+    Private Sub InsertLabelClick(sender As System.Object, e As System.EventArgs) Handles NewListButton.Click
         Dim GrdF As GridForm = AppContext.ChartFormFactory.ActiveForm()
         Dim name As String = LabelHelpers.NewLabelName()
         If EditNameDescFrm.DoEdit(name, StringTable2.GetText(319331), StringTable2.GetText(319352), Me) = System.Windows.Forms.DialogResult.OK Then
@@ -234,32 +234,32 @@ Partial Public NotInheritable Class ValueLabelFrm
             ' new entry and then confirms the form.
             If Not LabelHelpers.LabelNameExists(0, name) Then
                 LabelHelpers.AddValueLabelList(name)
-                Dim Item = LabelListBox.Items.Add(GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt).Name)
-                LabelListBox.SelectedItem = GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt).Name
+                Dim Item = ListNamesBox.Items.Add(GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt).Name)
+                ListNamesBox.SelectedItem = GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt).Name
                 UpdateButtonsEnabled()
                 GrdF.WorkbookState.Modified = True
-                OK.PerformClick()
+                OkButton.PerformClick()
             Else
                 Dim d = MessageBox.Show(StringTable2.GetText(319379), StringTable2.GetText(319537), MessageBoxButtons.OK, MessageBoxIcon.Error)
-                CloseBut.PerformClick()
+                CancelButton.PerformClick()
             End If
         End If
     End Sub
 
 
-    Private Sub ListSelectionChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ListSelectionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListNamesBox.SelectedIndexChanged
 
         ' The list maps to Labels by adding _arrayBase, and only array entries from 1 up are shown
         ' in the sheet. With _arrayBase = 1, SelectedIndex 0 shows Labels(1), and SelectedIndex -1
         ' (no selection) maps to 0 and clears the sheet instead.
-        If LabelListBox.SelectedIndex >= 1 - _arrayBase Then
-            Call ShowLabelListInSheet(AppContext.ChartFormFactory.ActiveForm().WorkbookState.Labels(LabelListBox.SelectedIndex + _arrayBase))
-            LabelName.Text = StringTable2.GetText(275789) & FormatHelpers.AddQuotes(CStr(LabelListBox.SelectedItem), False) & StringTable2.GetText(318739)
+        If ListNamesBox.SelectedIndex >= 1 - _arrayBase Then
+            Call PutListOnSheet(AppContext.ChartFormFactory.ActiveForm().WorkbookState.Labels(ListNamesBox.SelectedIndex + _arrayBase))
+            ListLabel.Text = StringTable2.GetText(275789) & FormatHelpers.AddQuotes(CStr(ListNamesBox.SelectedItem), False) & StringTable2.GetText(318739)
         Else
 
 
-            DataSheet().ClearRange(0, 0, DataSheet().RowCount, DataSheet().ColumnCount, True)
-            LabelName.Text = StringTable2.GetText(317775)
+            SpreadSheet.ClearRange(0, 0, SpreadSheet.RowCount, SpreadSheet.ColumnCount, True)
+            ListLabel.Text = StringTable2.GetText(317775)
 
         End If
 
@@ -267,7 +267,7 @@ Partial Public NotInheritable Class ValueLabelFrm
     End Sub
 
 
-    Private Sub FileNameLeave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub FileNameLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles FileBrowseButton.Click
 
         Dim fName As String = ""
         Try
@@ -278,7 +278,7 @@ Partial Public NotInheritable Class ValueLabelFrm
             ' casing does not reload it.
             If UCase(fName) <> UCase(_currentLabelName) Then
                 _currentLabelName = fName
-                FnameBox.Text = fName
+                FilePathTextBox.Text = fName
                 ApplyValueLabelInput(fName)
             End If
         Catch exn As Exception

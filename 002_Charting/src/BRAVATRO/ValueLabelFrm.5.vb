@@ -11,16 +11,16 @@ Partial Public NotInheritable Class ValueLabelFrm
 		LName = Trim(LName)
 		If FileHelpers.Is_Numeric_Unit(LName) Then
 			FileHelpers.Get_Min_Max(LName, Min_, Max_)
-			LabelNameLbl.Text = StringTable2.GetText(275789) & FormatHelpers.JustFile(Max_, False) & StringTable2.GetText(318739)
-			LabelNameText.Text = LabelHelpers.Numeric_Unit_Desc(LName, False)
+			ListLabel.Text = StringTable2.GetText(275789) & FormatHelpers.JustFile(Max_, False) & StringTable2.GetText(318739)
+			FilePreviewTextBox.Text = LabelHelpers.Numeric_Unit_Desc(LName, False)
 		Else
 			If LName = "" Then
-				LabelNameLbl.Text = StringTable2.GetText(317775)
-				LabelNameText.Text = ""
+				ListLabel.Text = StringTable2.GetText(317775)
+				FilePreviewTextBox.Text = ""
 			Else
 				FileHelpers.Get_Min_Max(LName, Min_, Max_)
-				LabelNameLbl.Text = StringTable2.GetText(275789) & FormatHelpers.JustFile(Max_, False) & StringTable2.GetText(318739)
-				LabelNameText.Text = StringTable2.GetText(321820)
+				ListLabel.Text = StringTable2.GetText(275789) & FormatHelpers.JustFile(Max_, False) & StringTable2.GetText(318739)
+				FilePreviewTextBox.Text = StringTable2.GetText(321820)
 			End If
 		End If
 	End Sub

@@ -10,7 +10,7 @@ Namespace BRAVATRO
 Partial Public NotInheritable Class ValueLabelFrm
     Inherits System.Windows.Forms.Form
 
-    Private Sub OnViewOutputClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub OnViewOutputClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles EditFileButton.Click
         Try
             ' Only an existing file ending in .TXT, in any case, is opened directly. Every other
             ' name goes to the program lookup below.
@@ -85,7 +85,7 @@ Partial Public NotInheritable Class ValueLabelFrm
             Values(N) = ExportHelpers.GetCellValue(AppContext.ChartFormFactory.GetMainForm().DataSheet(), N, ColumnIndex)
         Next
         RankUtilities.SortValues(ValueModule.DataKind.Ascending2, Count, Values)
-        SpreadSheet_Sheet1.ClearRange(0, 0, SpreadSheet_Sheet1.NonEmptyRowCount, 1, True)
+        SpreadSheet.ClearRange(0, 0, SpreadSheet.NonEmptyRowCount, 1, True)
         For I As Integer = 1 To Count
             ' After the ascending sort, equal values are adjacent, so comparing with the previous
             ' element keeps one of each. The comparison is on CStr text, so 1 and "1" count as
@@ -94,8 +94,8 @@ Partial Public NotInheritable Class ValueLabelFrm
                 J = J + 1
                 ' The sheet grows 500 rows at a time whenever the next distinct value would fall
                 ' past the last row.
-                If J > SpreadSheet_Sheet1.RowCount Then SpreadSheet_Sheet1.RowCount += 500
-                ExportHelpers.SetCellValueSafe(SpreadSheet_Sheet1, J, 1, Values(I))
+                If J > SpreadSheet.RowCount Then SpreadSheet.RowCount += 500
+                ExportHelpers.SetCellValueSafe(SpreadSheet, J, 1, Values(I))
             End If
         Next
     End Sub
@@ -104,7 +104,7 @@ Partial Public NotInheritable Class ValueLabelFrm
         Dim V As String
         ' With an empty sheet this is -1. The loop then does not run and both arrays end with only
         ' element 0.
-        Dim NumNonEmptyRows As Integer = SpreadSheet_Sheet1.NonEmptyRowCount - 1
+        Dim NumNonEmptyRows As Integer = SpreadSheet.NonEmptyRowCount - 1
 
         ' The arrays are 1-based, so one extra slot is allocated. They are cut down to the real
         ' count at the end.
@@ -112,8 +112,8 @@ Partial Public NotInheritable Class ValueLabelFrm
         ReDim VList.Labels(NumNonEmptyRows + 1)
         VList.NumValueLabels = 0
         For I As Integer = 0 To NumNonEmptyRows
-            Dim O As String = Trim(CStr(ExportHelpers.GetCellValue(SpreadSheet_Sheet1, I + 1, 1)))
-            V = Trim(CStr(ExportHelpers.GetCellValue(SpreadSheet_Sheet1, I + 1, 2)))
+            Dim O As String = Trim(CStr(ExportHelpers.GetCellValue(SpreadSheet, I + 1, 1)))
+            V = Trim(CStr(ExportHelpers.GetCellValue(SpreadSheet, I + 1, 2)))
             ' A row is dropped only when both its value and its label are blank after trimming.
             If O <> "" Or V <> "" Then
                 VList.NumValueLabels = VList.NumValueLabels + 1
@@ -165,7 +165,7 @@ Partial Public NotInheritable Class ValueLabelFrm
             ' The project receives the result of Clone, not the dialog's own list object. The
             ' dialog is disposed whether or not OK was pressed.
             AppContext.ChartFormFactory.GetMainForm().ValueLabels.List(Index) = I._valueLabelList.Clone
-            UpdateSpreadWithList(I._valueLabelList)
+            PutListOnSheet(I._valueLabelList)
             AppContext.ChartFormFactory.GetMainForm().ValueLabels.Changed = True
         End If
         I.Dispose()
@@ -174,25 +174,25 @@ Partial Public NotInheritable Class ValueLabelFrm
     Public Sub SetScreenInputState(ByVal Type As Integer)
         Select Case Type
             Case 0 'Editing the current list
-                btnBrowse.Visible = True
-                cmdAllowEdit.Visible = True
-                lblCurrListLabel.Text = StringTable2.GetText(316014)
+                FileBrowseButton.Visible = True
+                EditListButton.Visible = True
+                ListLabel.Text = StringTable2.GetText(316014)
                 _optSymbol_0.Visible = True
                 _optSymbol_1.Visible = True
                 _chkVList_0.Visible = True
                 cmdPasteFrom.Visible = True
                 SetSpreadInputState(0)
-                pnlVList.Visible = False
-                cmdImport.Visible = False
-                pnlSpread.Visible = True
+                NamedListPanel.Visible = False
+                ImportListButton.Visible = False
+                ListPanel.Visible = True
             Case 1 'No list selected
 
-                btnBrowse.Visible = True
-                cmdAllowEdit.Visible = False
-                If lstValueLabels.SelectedIndex >= 0 Then
-                    lblCurrListLabel.Text = "Current List : " & FormatHelpers.GeneralUnTic(CStr(lstValueLabels.SelectedItem), False) & " (Read-Only, Press Allow Edit to Change)"
+                FileBrowseButton.Visible = True
+                EditListButton.Visible = False
+                If ListNamesBox.SelectedIndex >= 0 Then
+                    ListLabel.Text = "Current List : " & FormatHelpers.GeneralUnTic(CStr(ListNamesBox.SelectedItem), False) & " (Read-Only, Press Allow Edit to Change)"
                 Else
-                    lblCurrListLabel.Text = "No List Selected, Press New to Create a Value Label List."
+                    ListLabel.Text = "No List Selected, Press New to Create a Value Label List."
                 End If
 
                 _optSymbol_0.Visible = False
@@ -200,29 +200,29 @@ Partial Public NotInheritable Class ValueLabelFrm
                 _chkVList_0.Visible = False
                 cmdPasteFrom.Visible = False
                 SetSpreadInputState(1)
-                cmdImport.Visible = False
-                pnlSpread.Visible = True
-                pnlVList.Visible = True
+                ImportListButton.Visible = False
+                ListPanel.Visible = True
+                NamedListPanel.Visible = True
             Case 2
-                btnBrowse.Visible = True
-                pnlSpread.Visible = False
-                pnlVList.Visible = False
-                cmdImport.Visible = True
+                FileBrowseButton.Visible = True
+                ListPanel.Visible = False
+                NamedListPanel.Visible = False
+                ImportListButton.Visible = True
             Case 3
-                btnBrowse.Visible = False
-                pnlVList.Visible = False
-                cmdImport.Visible = False
+                FileBrowseButton.Visible = False
+                NamedListPanel.Visible = False
+                ImportListButton.Visible = False
 
-                pnlSpread.Visible = True
+                ListPanel.Visible = True
                 SetSpreadInputState(0)
 
                 'Kludge to get the manual
                 'button to show up correctly
-                With SpreadSheet_Sheet1.Columns(1)
+                With SpreadSheet.Columns(1)
                     .Width = .Width + 30
                 End With
-                cmdAllowEdit.Visible = True
-                lblCurrListLabel.Text = StringTable2.GetText(316014)
+                EditListButton.Visible = True
+                ListLabel.Text = StringTable2.GetText(316014)
                 _optSymbol_0.Visible = True
                 _optSymbol_1.Visible = True
                 _chkVList_0.Visible = False
@@ -230,23 +230,23 @@ Partial Public NotInheritable Class ValueLabelFrm
             Case 4
                 ' Height and form width change relative to their current values, so every call in
                 ' this mode applies the change again.
-                pnlVList.Height += DpiScaler.ScaleHeight(15)
-                btnBrowse.Visible = False
+                NamedListPanel.Height += DpiScaler.ScaleHeight(15)
+                FileBrowseButton.Visible = False
 
-                cmdAllowEdit.Visible = False
+                EditListButton.Visible = False
 
                 Me.Width = Me.Width - DpiScaler.ScaleByDpi(30)
 
-                btnExportVL.Left = cmdClose.Left
-                btnExportVL.Text = "OK"
+                OkButton.Left = CancelButton.Left
+                OkButton.Text = "OK"
 
-                cmdClose.Visible = False
-                RowColInfo.LabelText = "Exporting Edited Value Label List for " & FormatHelpers.GeneralUnTic(ReportSettings.ReportLayout.Name(4), False)
-                lblListLabel.Text = "List Label"
-                If lstValueLabels.SelectedIndex >= 0 Then
-                    lblCurrListLabel.Text = "Current List : " & FormatHelpers.GeneralUnTic(CStr(lstValueLabels.SelectedItem), False) & " (Read-Only, Press Allow Edit to Change)"
+                CancelButton.Visible = False
+                HeadingUnderline3.LabelText = "Exporting Edited Value Label List for " & FormatHelpers.GeneralUnTic(ReportSettings.ReportLayout.Name(4), False)
+                InfoLabel2.Text = "List Label"
+                If ListNamesBox.SelectedIndex >= 0 Then
+                    ListLabel.Text = "Current List : " & FormatHelpers.GeneralUnTic(CStr(ListNamesBox.SelectedItem), False) & " (Read-Only, Press Allow Edit to Change)"
                 Else
-                    lblCurrListLabel.Text = "No List Selected, Press New to Create a Value Label List."
+                    ListLabel.Text = "No List Selected, Press New to Create a Value Label List."
                 End If
 
                 _optSymbol_0.Visible = False
@@ -254,9 +254,9 @@ Partial Public NotInheritable Class ValueLabelFrm
                 _chkVList_0.Visible = False
                 cmdPasteFrom.Visible = False
                 SetSpreadInputState(1)
-                cmdImport.Visible = False
-                pnlSpread.Visible = True
-                pnlVList.Visible = True
+                ImportListButton.Visible = False
+                ListPanel.Visible = True
+                NamedListPanel.Visible = True
         End Select
 
     End Sub
@@ -265,45 +265,45 @@ Partial Public NotInheritable Class ValueLabelFrm
 
         Select Case Type
             Case 0 'editable spreadsheet
-                SpreadSheet.SelectionBlockOptions = FarPoint.Win.Spread.SelectionBlockOptions.Cells Or FarPoint.Win.Spread.SelectionBlockOptions.Rows Or FarPoint.Win.Spread.SelectionBlockOptions.Columns Or FarPoint.Win.Spread.SelectionBlockOptions.Sheet
-                SpreadSheet_Sheet1.Columns(0).BackColor = Color.White
-                SpreadSheet_Sheet1.Columns(1).BackColor = Color.White
-                SpreadSheet.Skin = AppContext.ChartFormFactory.GetMainForm().MainSpread().Skin
-                SpreadSheet.SetCursor(CursorType.Normal, Nothing)
-                SpreadSheet_Sheet1.ActiveColumnIndex = 0
-                SpreadSheet_Sheet1.ActiveRowIndex = 0
-                SpreadSheet.ShowActiveCell(FarPoint.Win.Spread.VerticalPosition.Nearest, FarPoint.Win.Spread.HorizontalPosition.Nearest)
-                SpreadSheet.TabStop = True
+                SpreadControl.SelectionBlockOptions = FarPoint.Win.Spread.SelectionBlockOptions.Cells Or FarPoint.Win.Spread.SelectionBlockOptions.Rows Or FarPoint.Win.Spread.SelectionBlockOptions.Columns Or FarPoint.Win.Spread.SelectionBlockOptions.Sheet
+                SpreadSheet.Columns(0).BackColor = Color.White
+                SpreadSheet.Columns(1).BackColor = Color.White
+                SpreadControl.Skin = AppContext.ChartFormFactory.GetMainForm().MainSpread().Skin
+                SpreadControl.SetCursor(CursorType.Normal, Nothing)
+                SpreadSheet.ActiveColumnIndex = 0
+                SpreadSheet.ActiveRowIndex = 0
+                SpreadControl.ShowActiveCell(FarPoint.Win.Spread.VerticalPosition.Nearest, FarPoint.Win.Spread.HorizontalPosition.Nearest)
+                SpreadControl.TabStop = True
             ' Read-only mode turns off block selection, greys both columns, shows the No cursor
             ' and removes the grid from tab order.
             Case 1 'non-editable spreadsheet
-                SpreadSheet.SelectionBlockOptions = FarPoint.Win.Spread.SelectionBlockOptions.None
-                SpreadSheet_Sheet1.Columns(0).BackColor = Color.WhiteSmoke
-                SpreadSheet_Sheet1.Columns(1).BackColor = Color.WhiteSmoke
-                SpreadSheet.InterfaceRenderer = Nothing
-                SpreadSheet_Sheet1.GrayAreaBackColor = Color.LightGray
-                SpreadSheet.SetCursor(CursorType.Normal, Cursors.No)
-                SpreadSheet_Sheet1.ActiveColumnIndex = 0
-                SpreadSheet_Sheet1.ActiveRowIndex = 0
-                SpreadSheet.ShowActiveCell(FarPoint.Win.Spread.VerticalPosition.Nearest, FarPoint.Win.Spread.HorizontalPosition.Nearest)
+                SpreadControl.SelectionBlockOptions = FarPoint.Win.Spread.SelectionBlockOptions.None
+                SpreadSheet.Columns(0).BackColor = Color.WhiteSmoke
+                SpreadSheet.Columns(1).BackColor = Color.WhiteSmoke
+                SpreadControl.InterfaceRenderer = Nothing
+                SpreadSheet.GrayAreaBackColor = Color.LightGray
+                SpreadControl.SetCursor(CursorType.Normal, Cursors.No)
+                SpreadSheet.ActiveColumnIndex = 0
+                SpreadSheet.ActiveRowIndex = 0
+                SpreadControl.ShowActiveCell(FarPoint.Win.Spread.VerticalPosition.Nearest, FarPoint.Win.Spread.HorizontalPosition.Nearest)
 
-                SpreadSheet.TabStop = False
+                SpreadControl.TabStop = False
         End Select
     End Sub
 
     Private Sub UpdateButtonsEnabled()
         ' With _arrayBase 0 a selected index of at least 1 is required, and with 1 any selection
         ' from 0 up. And evaluates both sides.
-        If AppContext.ChartFormFactory.GetMainForm().ValueLabels.NumberOfLists >= 1 And lstValueLabels.SelectedIndex >= 1 - _arrayBase Then
-            cmdEdit.Enabled = True
-            cmdRename.Enabled = True
-            cmdDelete.Enabled = True
-            cmdShowCurr.Enabled = True
+        If AppContext.ChartFormFactory.GetMainForm().ValueLabels.NumberOfLists >= 1 And ListNamesBox.SelectedIndex >= 1 - _arrayBase Then
+            EditListButton.Enabled = True
+            RenameListButton.Enabled = True
+            DeleteListButton.Enabled = True
+            DuplicateListButton.Enabled = True
         Else
-            cmdEdit.Enabled = False
-            cmdRename.Enabled = False
-            cmdDelete.Enabled = False
-            cmdShowCurr.Enabled = False
+            EditListButton.Enabled = False
+            RenameListButton.Enabled = False
+            DeleteListButton.Enabled = False
+            DuplicateListButton.Enabled = False
         End If
     End Sub
 End Class
