@@ -193,8 +193,8 @@ Partial Public NotInheritable Class VarSelFrm
                     ReDim VarNames(NumVar)
                     ReDim VarLabels(NumVar)
                     For J = 1 To NumVar
-                        VarNames(J) = LineParser.TrimToLength(varinfo(J).Name)
-                        VarLabels(J) = LineParser.TrimToLength(varinfo(J).Label)
+                        VarNames(J) = LineParser.CleanText(varinfo(J).Name)
+                        VarLabels(J) = LineParser.CleanText(varinfo(J).Label)
                     Next
                 Else
                     Dim answer As DialogResult = MessageBox.Show(StringTable2.GetText(328240) + FName + StringTable2.GetText(328261))
