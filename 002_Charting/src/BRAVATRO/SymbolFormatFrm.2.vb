@@ -7,8 +7,6 @@ Namespace BRAVATRO
 Partial Public NotInheritable Class SymbolFormatFrm
     Inherits System.Windows.Forms.Form
 
-    Friend UseSingleBase As Boolean
-    Private _formatButtons() As SplitButton
 
     Private Sub HandleToolStripClick(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim i As Integer

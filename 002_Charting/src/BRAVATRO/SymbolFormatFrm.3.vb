@@ -19,9 +19,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
 
 #Region "VARIABLES"
 
-    Friend _fillGroups As FillGroupsStructure
 
-    Private _displayMode As Integer
 
     Private _handlersWired2 As Boolean
 

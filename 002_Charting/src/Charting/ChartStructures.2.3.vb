@@ -144,6 +144,11 @@ Partial Module ChartStructures
 			Initialize(Color.FromArgb(argb))
 		End Sub
 
+		''' <summary>Pref with a gradient type, turn, center and two ARGB colors, as the six-argument Initialize.</summary>
+		Friend Sub Pref(ByVal kind As Integer, ByVal turn As Single, ByVal centerX As Single, ByVal centerY As Single, ByVal argb1 As Integer, ByVal argb2 As Integer)
+			Initialize(kind, turn, centerX, centerY, argb1, argb2)
+		End Sub
+
 		Friend Sub Set_Fill(ByVal c As Color)
 			Initialize(c)
 		End Sub
