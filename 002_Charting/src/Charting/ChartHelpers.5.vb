@@ -108,6 +108,18 @@ Partial Module ChartHelpers
         frm = Nothing
 
     End Sub
+    ''' <summary>
+    ''' EditFill for a single colour: the colour is edited as a solid fill and comes back as that
+    ''' fill's colour; on Cancel it stays as passed in.
+    ''' </summary>
+    Sub EditColor(ByRef btn As System.Windows.Forms.Button, ByRef color As System.Drawing.Color, ByVal count As Integer)
+
+        Dim fill As ChartStructures.FillStructure
+        fill.Initialize(color)
+        EditFill(btn, fill, count)
+        color = fill.SolidColor
+
+    End Sub
     Sub EditGradient(ByRef btn As System.Windows.Forms.Button, ByRef gradient As ChartStructures.GradientStructure, ByVal count As Integer)
 
         Dim frm As BRAVATRO.GradientFrm = AppContext.ChartFormFactory.GradientFrm
