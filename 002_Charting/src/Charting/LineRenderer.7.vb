@@ -224,6 +224,11 @@ Partial Module LineRenderer
         Return GetCurrentSymbol(symbolGroups)
     End Function
 
+    ''' <summary>Sets symbol to the defaults of the given shape in the given colour (SymbolStructure.Initialize).</summary>
+    Friend Sub InitializeSymbol(ByRef symbol As SymbolStructure, ByVal shape As BRAVATRO.Enums._SymbolShapes, ByVal color As Color)
+        symbol.Initialize(CInt(shape), color)
+    End Sub
+
     Friend Function ToFillGroups(ByVal symbolGroups As SymbolGroupsStructure) As FillGroupsStructure
 
         Dim fillGroups As FillGroupsStructure
