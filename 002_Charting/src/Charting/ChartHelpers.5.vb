@@ -196,15 +196,15 @@ Partial Module ChartHelpers
         ' texts the form already has.
         Select Case index
             Case 1
-                frm.FirstOption.Text = StringTable2.GetText(538172)
-                frm.SecondOption.Text = StringTable2.GetText(538253)
+                frm.ConstantRadio.Text = StringTable2.GetText(538172)
+                frm.DataRadio.Text = StringTable2.GetText(538253)
                 frm.CaptionLabel.Text = StringTable2.GetText(496141)
                 frm.FirstValueEdit.Label.Text = StringTable2.GetText(538354)
                 frm.SecondValueEdit.Label.Text = StringTable2.GetText(538377)
                 frm.ThirdValueEdit.Label.Text = StringTable2.GetText(538420)
             Case 2
-                frm.FirstOption.Text = StringTable2.GetText(538465)
-                frm.SecondOption.Text = StringTable2.GetText(538538)
+                frm.ConstantRadio.Text = StringTable2.GetText(538465)
+                frm.DataRadio.Text = StringTable2.GetText(538538)
                 frm.CaptionLabel.Text = StringTable2.GetText(64366)
                 frm.FirstValueEdit.Label.Text = StringTable2.GetText(538631)
                 frm.SecondValueEdit.Label.Text = StringTable2.GetText(538650)
