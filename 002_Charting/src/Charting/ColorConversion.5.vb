@@ -325,6 +325,24 @@ Partial Module ColorConversion
     ''' Keys follow the same prefix-plus-index scheme that InitializeColorTables reads, pages first,
     ''' then rows. A count of 0 writes nothing.
     ''' </summary>
+    ''' <summary>
+    ''' Stores one colour value of the link matrix table under section and key, as the text that
+    ''' InitializeColorTables reads back with Val.
+    ''' </summary>
+    Private Sub SaveLinkColor(ByVal section As String, ByVal key As String, ByVal value As Double)
+        DpiScaler.WriteSetting(DpiScaler.ConfigScope.Standard, section, key, Trim(CStr(value)), True)
+    End Sub
+
+    ''' <summary>SaveLinkColor for the line colour table.</summary>
+    Private Sub SaveLineColor(ByVal section As String, ByVal key As String, ByVal value As Double)
+        SaveLinkColor(section, key, value)
+    End Sub
+
+    ''' <summary>SaveLinkColor for the line column colour table.</summary>
+    Private Sub SaveColumnColor(ByVal section As String, ByVal key As String, ByVal value As Double)
+        SaveLinkColor(section, key, value)
+    End Sub
+
     Public Sub ProcessTableOne()
         Dim s2 As String
         Dim s1 As String
