@@ -101,9 +101,9 @@ Namespace Charting
                             Next
                         End If
                         If useRawSymbols = True Then
-                            SymbolDraw(index, plot.PlotData.NumGroups, legendSymbols, plot.Symbols, plot.Legend, graphics)
+                            DrawGroupSymbolEntries(index, plot.PlotData.NumGroups, legendSymbols, plot.Legend, graphics)
                         Else
-                            CurveEntryDraw(index, plot.PlotData.NumGroups, legendSymbols, plot.Legend, graphics)
+                            DrawGroupSymbolEntries(index, plot.PlotData.NumGroups, legendSymbols, plot.Legend, graphics)
                         End If
                         ' Restores the caller's display type after the temporary override.
                         plot.Legend.GLabSymDisplayType = savedDisplayType
@@ -146,7 +146,7 @@ Namespace Charting
                     Case 2 'Ext Lines
                         DrawVerticalLabels(index, plot.NumLines, plot.Legend, plot.ExtraLines, plot.Line, graphics)
                     Case 3 'extra symbols
-                        CurveExtraSymbolsEntry(index, plot.Legend, plot.ExtraSymbols, graphics)
+                        DrawExtraSymbolEntries(index, plot.Legend, plot.ExtraSymbols, graphics)
                 End Select
             Next
         End Sub

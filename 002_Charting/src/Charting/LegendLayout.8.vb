@@ -424,5 +424,49 @@ Partial Module LegendLayout
         entryInSection += 1
         legend.SectionCount(legend.NumSections) = entryInSection
     End Sub
+    ''' <summary>
+    ''' The group entries of a legend for one pass of LayoutEntry: each shown group in the legend's
+    ''' group order, up to numberOfGroups, with its symbol and its own or the custom label text.
+    ''' </summary>
+    Friend Sub DrawGroupSymbolEntries(ByVal pass As Integer, ByVal numberOfGroups As Integer, ByRef symbolGroups As ChartStructures.SymbolGroupsStructure, ByRef legend As ChartStructures.LegendType, ByRef canvas As System.Drawing.Graphics)
+        Dim column As Integer
+        Dim group As Integer
+        Dim symbol As ChartStructures.SymbolStructure
+        Dim entryText As String
+        For g As Integer = 1 To legend.NumGLab
+            group = legend.GroupOrder(g)
+            column = 0
+            If legend.GLab(group).Show <> 0 And legend.GLab(group).ShowGroup And group <= numberOfGroups Then
+                symbol = LineRenderer.GetCurrentSymbol(group, symbolGroups)
+                If legend.GLab(group).CustomLabel = 0 Then
+                    entryText = symbolGroups.Group(group).Text
+                Else
+                    entryText = legend.GLab(group).TxT.Text
+                End If
+                LayoutEntry(0, pass, group, column, entryText, legend, symbol, canvas)
+            End If
+        Next g
+    End Sub
+
+    ''' <summary>
+    ''' The extra-symbol entries for one pass of LayoutEntry: each shown symbol label whose extra
+    ''' symbol is active and has a numeric location, drawn with that symbol.
+    ''' </summary>
+    Friend Sub DrawExtraSymbolEntries(ByVal pass As Integer, ByRef legend As ChartStructures.LegendType, ByRef extraSymbols As ChartStructures.SymbolGroupsStructure, ByRef canvas As System.Drawing.Graphics)
+        Dim column As Integer
+        Dim symbol As ChartStructures.SymbolStructure
+        For index As Integer = 1 To legend.NumSLab
+            column = 0
+            With extraSymbols.Ref(index)
+                .Valid = 0
+                If IsNumeric(.LocationX) AndAlso IsNumeric(.LocationY) Then .Valid = 1
+            End With
+            If legend.SLab(index).Show <> 0 And extraSymbols.Ref(index).Active = 1 And extraSymbols.Ref(index).Valid = 1 Then
+                symbol = CType(extraSymbols.Group(index).Clone(), ChartStructures.SymbolStructure)
+                LayoutEntry(2, pass, index, column, legend.SLab(index).TxT.Text, legend, symbol, canvas)
+            End If
+        Next index
+    End Sub
+
 End Module
 End Namespace

@@ -213,7 +213,7 @@ Partial Module LegendLayout
 
       LayoutLegendSections(XOrigin, RoseChart.Legend, gr)
 
-      DrawRoseLegendEntries(XOrigin, RoseChart, gr)
+      DrawLegendEntries(RoseChart, XOrigin, RoseChart.PlotData.NumGroups, RoseChart.Symbols, RoseChart.Legend, gr)
     End If
   End Sub
 
