@@ -570,5 +570,173 @@ Partial Module LegendLayout
 
     End Sub
 
+    ''' <summary>A line legend entry without a symbol on its line sample (see the overload with one).</summary>
+    Friend Sub DrawLegendEntry(ByVal kind As Integer, ByVal pass As Integer, ByVal labelIndex As Integer, ByRef column As Integer, ByVal entryText As String, ByVal isFirst As Boolean, ByVal isLast As Boolean, ByRef legend As ChartStructures.LegendType, ByRef lineFormat As ChartStructures.LineStructure, ByRef gr As System.Drawing.Graphics)
+        Dim noSymbol As ChartStructures.SymbolStructure
+        LayoutLineEntry(kind, pass, labelIndex, column, entryText, isFirst, isLast, legend, lineFormat, noSymbol, False, gr)
+    End Sub
+
+    ''' <summary>A line legend entry with the group's symbol drawn in the middle of its line sample.</summary>
+    Friend Sub DrawLegendEntry(ByVal kind As Integer, ByVal pass As Integer, ByVal labelIndex As Integer, ByRef column As Integer, ByVal entryText As String, ByVal isFirst As Boolean, ByVal isLast As Boolean, ByRef legend As ChartStructures.LegendType, ByRef lineFormat As ChartStructures.LineStructure, ByRef symbol As ChartStructures.SymbolStructure, ByRef gr As System.Drawing.Graphics)
+        LayoutLineEntry(kind, pass, labelIndex, column, entryText, isFirst, isLast, legend, lineFormat, symbol, True, gr)
+    End Sub
+
+    ''' <summary>
+    ''' One line legend entry in the three passes of LayoutEntry (1 measures, 2 records positions in
+    ''' legend.Entry, 3 draws): kind 1 the line labels (TLab), kind 2 the vertical line labels (VLab).
+    ''' The label's title and its column break belong to its first entry (isFirst); the label's extra
+    ''' vertical space follows its last entry (isLast). The line sample is the label's length long and
+    ''' its width thick, as the label or the labels' common settings give.
+    ''' </summary>
+    Private Sub LayoutLineEntry(ByVal kind As Integer, ByVal pass As Integer, ByVal labelIndex As Integer, ByRef column As Integer, ByVal entryText As String, ByVal isFirst As Boolean, ByVal isLast As Boolean, ByRef legend As ChartStructures.LegendType, ByVal lineFormat As ChartStructures.LineStructure, ByVal symbol As ChartStructures.SymbolStructure, ByVal hasSymbol As Boolean, ByRef gr As System.Drawing.Graphics)
+
+        Dim groups() As ChartStructures.LegendGroupType
+        Dim colorSource As Integer
+        Dim widthSource As Integer
+        Dim textLine As New ChartStructures.TextLineStructure
+        Dim titleLine As New ChartStructures.TextLineStructure
+        Dim textWidth, textHeight, titleWidth, titleHeight, boxHeight As Single
+        Dim showTitle As Boolean
+
+        textLine.Initialize()
+        titleLine.Initialize()
+
+        If kind = 2 Then
+            groups = legend.VLab
+            colorSource = legend.VLabColorSource
+            widthSource = legend.VLabWidthSource
+        Else
+            groups = legend.TLab
+            colorSource = legend.TLabColorSource
+            widthSource = legend.TLabWidthSource
+        End If
+
+        With groups(labelIndex)
+
+            If pass = 1 Then
+                StartNewColumn(column, If(isFirst, .NewColumn, 0), legend)
+            End If
+
+            showTitle = isFirst And .CustomTitle = 1
+            If showTitle Then
+                titleLine = CType(.Title.Clone(), ChartStructures.TextLineStructure)
+            End If
+
+            If .CustomFont = 0 Then
+                textLine = CType(groups(0).TxT.Clone(), ChartStructures.TextLineStructure)
+                If colorSource = 1 Then
+                    textLine.Color = ChartAxisHelpers.GetFillArgb(lineFormat.Fill)
+                    textLine.Transparency = lineFormat.Transparency
+                End If
+            Else
+                textLine = CType(.TxT.Clone(), ChartStructures.TextLineStructure)
+            End If
+            If .CustomLayout = 0 Then
+                ChartAxisHelpers.CopyTextLayout(groups(0).TxT, textLine)
+            Else
+                ChartAxisHelpers.CopyTextLayout(.TxT, textLine)
+            End If
+            textLine.VertAlign(textLine.LayType) = 0
+            textLine.Text = entryText
+
+            legend.EntryId += 1
+
+            ' Each entry of a label has its own text, so the text is measured in every pass.
+            TextMeasurer.MeasureText(textLine, textWidth, textHeight, gr)
+            If showTitle Then
+                TextMeasurer.MeasureText(titleLine, titleWidth, titleHeight, gr)
+            End If
+
+            If pass = 1 Then
+                legend.NumEntries += 1
+                If textHeight > legend.MaxTHeight Then legend.MaxTHeight = textHeight
+                If .CustomLength = 0 Then
+                    .LineLength = groups(0).Length
+                Else
+                    .LineLength = .Length
+                End If
+                .LineWidth = lineFormat.Style.Width
+                If widthSource = 1 Then .LineWidth = groups(0).Width
+                If .CustomWidth = 1 Then .LineWidth = .Width
+            End If
+            lineFormat.Style.Width = .LineWidth
+
+            Select Case legend.VertSpacingType
+                Case 0
+                    If pass = 1 Then
+                        boxHeight = MathHelper.ScaleValue(textHeight, .LineWidth * 1.2)
+                    Else
+                        boxHeight = MathHelper.ScaleValue(legend.MaxBoxHeight, .LineWidth * 1.2)
+                    End If
+                Case 1
+                    boxHeight = MathHelper.ScaleValue(textHeight, .LineWidth * 1.2)
+            End Select
+            If hasSymbol And (pass = 1 Or legend.VertSpacingType = 1) Then
+                boxHeight = MathHelper.ScaleValue(boxHeight, symbol.Radius * 2.8)
+            End If
+
+            If legend.Entry Is Nothing Then ReDim legend.Entry(10)
+            If legend.Entry.Count - 1 < legend.EntryId Then ReDim Preserve legend.Entry(legend.EntryId + 10)
+
+            Select Case pass
+                Case 1
+                    If isLast And .ShowVertSpace <> 0 Then legend.Entry(legend.EntryId).VerticalSpace = .VerticalSpace
+                Case 2
+                    With legend.Entry(legend.EntryId)
+                        .Height = legend.VertPosition
+                        .TitleHeight = titleHeight
+                        .TitleWidth = titleWidth
+                        .WidthText = textWidth
+                        .WidthSymbol = groups(labelIndex).LineLength
+                        If isLast And groups(labelIndex).ShowVertSpace <> 0 Then .VerticalSpace = groups(labelIndex).VerticalSpace
+                    End With
+                Case 3
+                    Dim rowHeight As Single
+                    If legend.Orientation = 1 Then
+                        rowHeight = legend.Entry(legend.EntryId).MaxHeight
+                    Else
+                        rowHeight = boxHeight
+                    End If
+                    Dim left As Single = legend.Left + legend.MarginInside(0)
+                    Dim entryTop As Single = legend.Top + legend.MarginInside(2) + legend.THeightTitle + legend.SpacingBefore + legend.Entry(legend.EntryId).Vert
+                    If showTitle Then
+                        AxisRangeCalculator.DrawText(titleLine, legend.Entry(legend.EntryId).WidthEntry, titleHeight, left + legend.Entry(legend.EntryId).HortSymbol, entryTop, 1, gr)
+                        If legend.Orientation = 0 Then entryTop = entryTop + titleHeight
+                    End If
+                    If legend.Orientation = 1 Then entryTop = entryTop + legend.Entry(legend.EntryId).MaxTitleHeight
+
+                    Dim lineWidth As Single = legend.Entry(legend.EntryId).WidthSymbol
+                    Dim lineY As Integer = CInt(entryTop + rowHeight / 2)
+                    Dim lineLeft As Single = left + legend.Entry(legend.EntryId).HortSymbol + (legend.Entry(legend.EntryId).SymbolSpace - lineWidth) / 2
+                    LineRenderer.DrawSimpleLine(BRAVATRO.Enums._LineDirection.Horizontal, CInt(lineLeft), lineY, CInt(lineLeft + lineWidth), lineY, lineFormat, gr)
+                    If hasSymbol Then
+                        LineRenderer.DrawSymbol(symbol, lineLeft + lineWidth / 2, lineY, gr)
+                    End If
+
+                    Dim textX As Single = left + legend.Entry(legend.EntryId).HortText
+                    Dim textY As Single = entryTop + textHeight * 0.05
+                    If textHeight < rowHeight Then textY += (rowHeight - textHeight) * 0.5
+                    If textHeight < legend.MaxTHeight Then textX += (legend.MaxTHeight - textHeight) * 0.15
+                    AxisRangeCalculator.DrawText(textLine, textWidth, boxHeight, textX, textY, 1, gr)
+            End Select
+
+            If pass = 1 Or legend.VertSpacingType = 1 Then
+                legend.VertPosition = legend.VertPosition + boxHeight
+            Else
+                legend.VertPosition = legend.VertPosition + legend.MaxBoxHeight
+            End If
+            legend.VertPosition = legend.VertPosition + (legend.SpacingBefore + legend.SpacingAfter)
+            If legend.Orientation = 0 And isLast And .ShowVertSpace <> 0 Then
+                legend.VertPosition = legend.VertPosition + .VerticalSpace
+            End If
+
+            If pass <> 3 And boxHeight > legend.MaxBoxHeight Then legend.MaxBoxHeight = boxHeight
+            If pass = 2 Then
+                legend.Entry(legend.EntryId).Height = legend.VertPosition - legend.Entry(legend.EntryId).Height
+            End If
+        End With
+
+    End Sub
+
 End Module
 End Namespace

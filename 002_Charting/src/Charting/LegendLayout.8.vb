@@ -433,9 +433,9 @@ Partial Module LegendLayout
         Dim group As Integer
         Dim symbol As ChartStructures.SymbolStructure
         Dim entryText As String
+        column = 0
         For g As Integer = 1 To legend.NumGLab
             group = legend.GroupOrder(g)
-            column = 0
             If legend.GLab(group).Show <> 0 And legend.GLab(group).ShowGroup And group <= numberOfGroups Then
                 symbol = LineRenderer.GetCurrentSymbol(group, symbolGroups)
                 If legend.GLab(group).CustomLabel = 0 Then
@@ -455,8 +455,8 @@ Partial Module LegendLayout
     Friend Sub DrawExtraSymbolEntries(ByVal pass As Integer, ByRef legend As ChartStructures.LegendType, ByRef extraSymbols As ChartStructures.SymbolGroupsStructure, ByRef canvas As System.Drawing.Graphics)
         Dim column As Integer
         Dim symbol As ChartStructures.SymbolStructure
+        column = 0
         For index As Integer = 1 To legend.NumSLab
-            column = 0
             With extraSymbols.Ref(index)
                 .Valid = 0
                 If IsNumeric(.LocationX) AndAlso IsNumeric(.LocationY) Then .Valid = 1
