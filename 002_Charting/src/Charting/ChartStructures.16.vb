@@ -407,5 +407,43 @@ Partial Module ChartSymbolHelper
         PD = New ChartStructures.PiePlotDataType
         InitializePiePlotData(PD)
     End Sub
+    ''' <summary>
+    ''' The width of a pie slice's legend mark when it is a character (shape -999): the width of its
+    ''' text as ChartHelpers.MeasureSymbolSize measures a character symbol of the same shape and size.
+    ''' </summary>
+    Friend Function GetSymbolWidth(ByVal slice As ChartStructures.SliceStructure, ByVal g As Graphics) As Single
+        Dim symbol As ChartStructures.SymbolStructure
+        symbol.Shape = slice.Shape
+        symbol.Radius = slice.Radius
+        symbol.PcntSize = slice.PcntSize
+        Return ChartHelpers.MeasureSymbolSize(symbol, g)
+    End Function
+
+    ''' <summary>
+    ''' Draws a pie slice's legend mark: a wedge of the slice's radius centred on (centerX, centerY),
+    ''' from startAngle through sweepAngle degrees, filled with the slice's fill and outlined with its
+    ''' border colour and width.
+    ''' </summary>
+    Friend Sub DrawSymbol(ByVal slice As ChartStructures.SliceStructure, ByVal centerX As Single, ByVal centerY As Single, ByVal startAngle As Single, ByVal sweepAngle As Single, ByRef g As Graphics)
+        Dim diameter As Single = slice.Radius * 2
+        Dim left As Single = centerX - slice.Radius
+        Dim top As Single = centerY - slice.Radius
+        If diameter <= 0 Then Exit Sub
+        Dim brush As System.Drawing.Brush = Nothing
+        slice.Fill.Bounds = New RectangleF(left, top, diameter, diameter)
+        ChartHelpers.CreateFillBrush(AxisRangeCalculator.TransparencyToAlpha(slice.FillTransparency), 1, slice.Fill, brush)
+        g.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
+        g.FillPie(brush, left, top, diameter, diameter, startAngle, sweepAngle)
+        brush.Dispose()
+        If slice.BorderWidth > 0 Then
+            slice.BorderColor.Bounds = New RectangleF(left, top, diameter, diameter)
+            ChartHelpers.CreateFillBrush(AxisRangeCalculator.TransparencyToAlpha(slice.BorderColorTransparency), 1, slice.BorderColor, brush)
+            Using outline As New Pen(brush, slice.BorderWidth)
+                g.DrawPie(outline, left, top, diameter, diameter, startAngle, sweepAngle)
+            End Using
+            brush.Dispose()
+        End If
+    End Sub
+
 End Module
 End Namespace

@@ -250,7 +250,7 @@ Namespace Charting
                                     .WidthText = tWidth1
                                     Select Case SliceStruct.Shape.Value
                                         Case -999
-                                            .WidthSymbol = ChartSymbolHelper.WidthSymbolLegend(SliceStruct, gr)
+                                            .WidthSymbol = ChartSymbolHelper.GetSymbolWidth(SliceStruct, gr)
                                         Case Else
                                             ' Symbol width uses the same 2.8 factor as the
                                             ' vertical space. A radius of 5 gives 14.
