@@ -503,6 +503,43 @@ Public NotInheritable Class Symbol3DFrm
         End If
     End Sub
 
+    ''' <summary>OK keeps the edit: the caller commits _symbolSettings when _loadingFlag is False.</summary>
+    Private Sub OkBtn_Click(ByVal sender As Object, ByVal e As EventArgs)
+        _loadingFlag = False
+        Me.Close()
+    End Sub
+
+    ''' <summary>Cancel discards the edit: the caller puts its own groups back when _loadingFlag is True.</summary>
+    Private Sub CancelBtn_Click(ByVal sender As Object, ByVal e As EventArgs)
+        _loadingFlag = True
+        Me.Close()
+    End Sub
+
+    ''' <summary>
+    ''' The spin boxes write their value into the edited symbol; once loaded, the preview and the
+    ''' ghost graph are redrawn. The border width also enables or disables the border colour controls.
+    ''' </summary>
+    Private Sub Spin_Size0_ValueChanged(ByVal sender As Object, ByVal e As EventArgs)
+        _symbolSettings.PcntSize = CSng(Spin_Size0.Value)
+        If isLoaded Then Call RefreshSymbolPreview(1)
+    End Sub
+
+    Private Sub Spin_BorderWidth0_ValueChanged(ByVal sender As Object, ByVal e As EventArgs)
+        _symbolSettings.BorderWidth = CSng(Spin_BorderWidth0.Value)
+        Call Set_BorderControlsEnabled(_symbolSettings)
+        If isLoaded Then Call RefreshSymbolPreview(1)
+    End Sub
+
+    Private Sub Spin_BorderColorTransparency_ValueChanged(ByVal sender As Object, ByVal e As EventArgs)
+        _symbolSettings.BorderColorTransparency = CInt(Spin_BorderColorTransparency.Value)
+        If isLoaded Then Call RefreshSymbolPreview(1)
+    End Sub
+
+    Private Sub Spin_FillTransparency_ValueChanged(ByVal sender As Object, ByVal e As EventArgs)
+        _symbolSettings.FillTransparency = CInt(Spin_FillTransparency.Value)
+        If isLoaded Then Call RefreshSymbolPreview(1)
+    End Sub
+
     '*****************************
     ' RESET (ALL) SYMBOLS/MAX    *
     '*****************************
