@@ -110,6 +110,24 @@ Public NotInheritable Class FillDefaultFrm
         RefreshPreview()
     End Sub
 
+    ''' <summary>
+    ''' Fills the fill button's drop-down before it opens: the colour palette for a solid colour, else
+    ''' the fill choices whose items Button_Clicked reads through ApplyFillStyle.
+    ''' </summary>
+    Private Sub Get_Window_Ready(ByVal sender As Object, ByVal e As EventArgs)
+        If _useSolidColor Then
+            ChartHelpers.PopulateButtonPalette(Btn_Fill)
+        Else
+            ChartHelpers.LoadLargeButtons(Btn_Fill)
+        End If
+    End Sub
+
+    ''' <summary>The transparency spin box sets the fill's transparency; once loaded the preview is redrawn.</summary>
+    Private Sub Number_CValueChanged(ByVal sender As Object, ByVal e As EventArgs)
+        _fillFormat.Transparency = CInt(Spin_Transparency.Value)
+        If Loaded Then RefreshPreview()
+    End Sub
+
     Private Sub ObjectChanged(ByVal sender As Object, ByVal e As EventArgs)
         Dim Name As String = CType(sender, CheckBox).Name
         If Name = Check_Fill.Name Then
