@@ -39,7 +39,7 @@ Public NotInheritable Class FillDefaultFrm
             AddHandler Radio_Groups.CheckedChanged, AddressOf Radio_Changed
             AddHandler Radio_SingleCustom.CheckedChanged, AddressOf Radio_Changed
             AddHandler Radio_Defaults.CheckedChanged, AddressOf Radio_Changed
-            Call ToolTipHelper.InitializeToolTip(ToolTip1, Me)
+            Call ToolTipHelper.SetTooltipsForm(ToolTip1, Me)
         End If
         ' AddObjectsToWindows sets the check boxes while Loaded is still False, so ObjectChanged
         ' updates the panels without redrawing the preview.

@@ -83,7 +83,7 @@ Public NotInheritable Class Symbol3DFrm
             AddHandler Radio_SingleCustom.CheckedChanged, AddressOf Radio_Changed
             AddHandler Radio_Defaults.CheckedChanged, AddressOf Radio_Changed
 
-            ToolTipHelper.ApplyToolTips(ToolTipNC1, Me)
+            ToolTipHelper.SetTooltipsForm(ToolTipNC1, Me)
         End If
 
         ' Set_GhostColor must run first. It sets the change-all check boxes, and the preview drawn
