@@ -21,9 +21,9 @@ Partial Module ColorConversion
         Dim V3 As Double
         Dim FValue As Double
         With ColorMode.Colors(3)
-            H = .A(0) / 255 * 360
-            S = .A(1) / 255
-            HSLV = .A(2) / 255
+            H = .Values(0) / 255 * 360
+            S = .Values(1) / 255
+            HSLV = .Values(2) / 255
         End With
         ' This branch does not return. With S = 0, V1, V2 and V3 all equal HSLV, so every sector
         ' below still yields the same gray.
@@ -76,9 +76,9 @@ Partial Module ColorConversion
         If GValue < 0 Then GValue = 0
         If BValue < 0 Then BValue = 0
         With ColorMode.Colors(1)
-            .A(0) = CInt(RValue)
-            .A(1) = CInt(GValue)
-            .A(2) = CInt(BValue)
+            .Values(0) = CInt(RValue)
+            .Values(1) = CInt(GValue)
+            .Values(2) = CInt(BValue)
         End With
     End Sub
 
@@ -101,9 +101,9 @@ Partial Module ColorConversion
         Dim W As Double
         Dim Z As Double
         With ColorMode.Colors(4)
-            R = .A(0) / 255
-            G = .A(1) / 255
-            B = .A(2) / 255
+            R = .Values(0) / 255
+            G = .Values(1) / 255
+            B = .Values(2) / 255
         End With
         H = R * 360
         ' Hue in radians; the constants below are 60°, 120° and 240°, which shift W into 0° to
@@ -167,9 +167,9 @@ Partial Module ColorConversion
         If GValue < 0 Then GValue = 0
         If BValue < 0 Then BValue = 0
         With ColorMode.Colors(1)
-            .A(0) = CInt(RValue)
-            .A(1) = CInt(GValue)
-            .A(2) = CInt(BValue)
+            .Values(0) = CInt(RValue)
+            .Values(1) = CInt(GValue)
+            .Values(2) = CInt(BValue)
         End With
     End Sub
 
@@ -406,9 +406,9 @@ Partial Module ColorConversion
         Dim Min As Double
         Dim Delta As Double
         With HSLI.Colors(1)
-            R = .A(0) / 255
-            G = .A(1) / 255
-            B = .A(2) / 255
+            R = .Values(0) / 255
+            G = .Values(1) / 255
+            B = .Values(2) / 255
         End With
         Max = MathHelper.ScaleValue(R, G)
         Max = MathHelper.ScaleValue(Max, B)
@@ -454,9 +454,9 @@ Partial Module ColorConversion
         With HSLI.Colors(3)
             ' Int truncates while the reverse conversion rounds, so a round trip can drift by one
             ' step.
-            .A(0) = Int(H * 255)
-            .A(1) = Int(S * 255)
-            .A(2) = Int(i * 255)
+            .Values(0) = Int(H * 255)
+            .Values(1) = Int(S * 255)
+            .Values(2) = Int(i * 255)
         End With
     End Sub
 End Module

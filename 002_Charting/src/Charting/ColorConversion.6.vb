@@ -243,6 +243,21 @@ Partial Module ColorConversion
         Next
     End Sub
 
+    ''' <summary>
+    ''' A cleared colour: slots 0 to 5 of Colors (the colour of each kind, 1 and 2 for points and
+    ''' lines, and the converted forms the converters read from slots 3 to 5), each with three
+    ''' channel values of 0, no kind and picture number 0.
+    ''' </summary>
+    Public Sub InitializeColor(ByRef color As PlotData.ColorType)
+        color.ColorCount = 0
+        color.ExtraValue = 0
+        ReDim color.Colors(5)
+        Dim slot As Integer
+        For slot = 0 To 5
+            ReDim color.Colors(slot).Values(2)
+        Next
+    End Sub
+
     Public Sub BuildColorSwatches(ByRef state As PlotData.ColorPanelState, ByRef panel As BRAVATRO.PanelFrm)
         Dim swatchIndex As Integer
         Dim swatches(Tolerances.Cells.SwatchCount) As PlotData.ColorType

@@ -321,9 +321,9 @@ Partial Module ColorConversion
         With color
             ' Only entry 5 of Colors is converted; components 0..2 are read as X, Y, Z on a 0..255
             ' scale and brought to 0..1 here.
-            x = .Colors(5).Components(0) / 255.0
-            y = .Colors(5).Components(1) / 255.0
-            z = .Colors(5).Components(2) / 255.0
+            x = .Colors(5).Values(0) / 255.0
+            y = .Colors(5).Values(1) / 255.0
+            z = .Colors(5).Values(2) / 255.0
 
             ' XYZ to linear RGB with the sRGB (D65) matrix. Example: X=Y=Z=255 gives x=y=z=1, so
             ' red=1.204794, green=0.948292, blue=0.908916.
@@ -347,9 +347,9 @@ Partial Module ColorConversion
             If green < 0.0 Then green = 0.0
             If blue < 0.0 Then blue = 0.0
 
-            .Colors(5).Components(0) = CInt(red)
-            .Colors(5).Components(1) = CInt(green)
-            .Colors(5).Components(2) = CInt(blue)
+            .Colors(5).Values(0) = CInt(red)
+            .Colors(5).Values(1) = CInt(green)
+            .Colors(5).Values(2) = CInt(blue)
         End With
     End Sub
 

@@ -54,14 +54,14 @@ Partial Module ColorConversion
                     ci = lngColor
                     UpdateColor(s.RegionColors(s.iColorRegion).ColorCount, KeyCode, ci, cr, Flex)
                     
-                    s.RegionColors(s.iColorRegion).Colors(s.RegionColors(s.iColorRegion).ColorCount).A(KeyCode) = cr
+                    s.RegionColors(s.iColorRegion).Colors(s.RegionColors(s.iColorRegion).ColorCount).Values(KeyCode) = cr
                     ConvertDown(s.RegionColors(s.iColorRegion).ColorCount, -1, s.RegionColors(s.iColorRegion))
                     
                     ' PaintMode is 1 while the text is written back, so the PaintMode check at the
                     ' top ignores any re-entry this write causes.
                     s.PaintMode = 1
                     
-                    CallByName(CObj(Flex.Controls(ResourceStrings.GetString(532561)))(KeyCode), ResourceStrings.GetString(45174), CallType.Let, CStr(s.RegionColors(s.iColorRegion).Colors(s.RegionColors(s.iColorRegion).ColorCount).A(KeyCode)))
+                    CallByName(CObj(Flex.Controls(ResourceStrings.GetString(532561)))(KeyCode), ResourceStrings.GetString(45174), CallType.Let, CStr(s.RegionColors(s.iColorRegion).Colors(s.RegionColors(s.iColorRegion).ColorCount).Values(KeyCode)))
                     s.PaintMode = 0
                     
                     CallByName(CObj(Flex.Controls(ResourceStrings.GetString(532572)))(0), ResourceStrings.GetString(532579), CallType.Let, System.Drawing.ColorTranslator.FromOle(s.RegionColors(s.iColorRegion).ExtraValue))
@@ -87,10 +87,10 @@ Partial Module ColorConversion
     Public Sub ResetColorTables(ByRef s As PlotData.ColorPanelState)
         ReDim s.RegionColors(10)
         
-        InitColorType(s.RegionColors(0))
+        InitializeColor(s.RegionColors(0))
         
         ReDim s.BitMapData(10)
-        ReDim s.BitMapData(0).A(2)
+        ReDim s.BitMapData(0).Values(2)
         
         Dim i As Integer
         For i = 1 To 10
@@ -105,7 +105,7 @@ Partial Module ColorConversion
         Dim D As Double
         Dim Clr2 As PlotData.ColorType
         
-        InitColorType(Clr2)
+        InitializeColor(Clr2)
         
         ReDim Clr(Count)
         
@@ -150,8 +150,8 @@ Partial Module ColorConversion
                         Clr(k) = Colors(m).ExtraValue
                     Case Else
                         For i = 0 To 2
-                            R = Colors(m).Colors(1).A(i)
-                            b = Colors(m + 1).Colors(1).A(i)
+                            R = Colors(m).Colors(1).Values(i)
+                            b = Colors(m + 1).Colors(1).Values(i)
                             ' The step per channel is the gap to the next key color divided by
                             ' this bucket's size.
                             vc(i) = CDbl(b - R) / cClr(m)
@@ -162,11 +162,11 @@ Partial Module ColorConversion
                         For D = 0 To c
                             k = k + 1
                             For i = 0 To 2
-                                Clr2.Colors(1).A(i) = CInt(Colors(m).Colors(1).A(i) + vc(i) * D)
+                                Clr2.Colors(1).Values(i) = CInt(Colors(m).Colors(1).Values(i) + vc(i) * D)
                                 ' Only negative channels are clamped here.
-                                If Clr2.Colors(1).A(i) < 0 Then Clr2.Colors(1).A(i) = 0
+                                If Clr2.Colors(1).Values(i) < 0 Then Clr2.Colors(1).Values(i) = 0
                             Next i
-                            Clr(k) = RGB2(Clr2.Colors(1).A(0), Clr2.Colors(1).A(1), Clr2.Colors(1).A(2))
+                            Clr(k) = RGB2(Clr2.Colors(1).Values(0), Clr2.Colors(1).Values(1), Clr2.Colors(1).Values(2))
                         Next D
                     End Select
                 Next m
