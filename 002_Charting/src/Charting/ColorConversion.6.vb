@@ -244,6 +244,40 @@ Partial Module ColorConversion
     End Sub
 
     ''' <summary>
+    ''' Converts a colour between its forms: -1 is the packed colour in ExtraValue, 1 the RGB channels
+    ''' in Colors(1), 3 hue/saturation/value in Colors(3), 4 hue/saturation/intensity in Colors(4) and
+    ''' 5 the XYZ channels in Colors(5). Every conversion goes through RGB; a form not listed is
+    ''' left as it is.
+    ''' </summary>
+    Public Sub ConvertColorSpace(ByVal fromForm As Integer, ByVal toForm As Integer, ByRef color As PlotData.ColorType)
+        If fromForm = toForm Then Exit Sub
+        Select Case fromForm
+            Case -1
+                color.Colors(1).Values(0) = color.ExtraValue And &HFF
+                color.Colors(1).Values(1) = (color.ExtraValue \ &H100) And &HFF
+                color.Colors(1).Values(2) = (color.ExtraValue \ &H10000) And &HFF
+            Case 3
+                ConvertHsvToRgb(color)
+            Case 4
+                ConvertHsiToRgb(color)
+            Case 5
+                ' ConvertColorToRgb leaves the RGB channels in Colors(5).
+                ConvertColorToRgb(color)
+                color.Colors(1) = CType(color.Colors(5).Clone(), PlotData.Color3Type)
+        End Select
+        Select Case toForm
+            Case -1
+                color.ExtraValue = CInt(RGB(color.Colors(1).Values(0), color.Colors(1).Values(1), color.Colors(1).Values(2)))
+            Case 3
+                ConvertRgbToHsv(color)
+            Case 4
+                ConvertRgbToHsi(color)
+            Case 5
+                ConvertRgbToXyz(color)
+        End Select
+    End Sub
+
+    ''' <summary>
     ''' A cleared colour: slots 0 to 5 of Colors (the colour of each kind, 1 and 2 for points and
     ''' lines, and the converted forms the converters read from slots 3 to 5), each with three
     ''' channel values of 0, no kind and picture number 0.

@@ -55,7 +55,7 @@ Partial Module ColorConversion
                     UpdateColor(s.RegionColors(s.iColorRegion).ColorCount, KeyCode, ci, cr, Flex)
                     
                     s.RegionColors(s.iColorRegion).Colors(s.RegionColors(s.iColorRegion).ColorCount).Values(KeyCode) = cr
-                    ConvertDown(s.RegionColors(s.iColorRegion).ColorCount, -1, s.RegionColors(s.iColorRegion))
+                    ConvertColorSpace(s.RegionColors(s.iColorRegion).ColorCount, -1, s.RegionColors(s.iColorRegion))
                     
                     ' PaintMode is 1 while the text is written back, so the PaintMode check at the
                     ' top ignores any re-entry this write causes.
