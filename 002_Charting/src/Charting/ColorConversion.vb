@@ -52,7 +52,7 @@ Partial Module ColorConversion
                     End If
                     
                     ci = lngColor
-                    UpdateColor(s.RegionColors(s.iColorRegion).ColorCount, KeyCode, ci, cr, Flex)
+                    ScaleChannelValue(s.RegionColors(s.iColorRegion).ColorCount, KeyCode, ci, cr, Flex)
                     
                     s.RegionColors(s.iColorRegion).Colors(s.RegionColors(s.iColorRegion).ColorCount).Values(KeyCode) = cr
                     ConvertColorSpace(s.RegionColors(s.iColorRegion).ColorCount, -1, s.RegionColors(s.iColorRegion))
@@ -166,7 +166,7 @@ Partial Module ColorConversion
                                 ' Only negative channels are clamped here.
                                 If Clr2.Colors(1).Values(i) < 0 Then Clr2.Colors(1).Values(i) = 0
                             Next i
-                            Clr(k) = RGB2(Clr2.Colors(1).Values(0), Clr2.Colors(1).Values(1), Clr2.Colors(1).Values(2))
+                            Clr(k) = RGB(Clr2.Colors(1).Values(0), Clr2.Colors(1).Values(1), Clr2.Colors(1).Values(2))
                         Next D
                     End Select
                 Next m
