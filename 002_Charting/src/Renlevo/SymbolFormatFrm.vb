@@ -18,61 +18,60 @@ Partial Public NotInheritable Class SymbolFormatFrm
     Friend WithEvents Btn_Cancel As System.Windows.Forms.Button
     Friend WithEvents Btn_OK As System.Windows.Forms.Button
     ''' <summary>
-    ''' The numbers in the Btn_Sym names are not in declaration order, and declaration order means
-    ''' nothing at run time. Code that needs these buttons in sequence has to go by the number in
-    ''' the name, not by their position in this list.
+    ''' The symbol buttons, one per shape; declaration order means nothing at run time. Code that
+    ''' needs them in sequence goes through CreateSplitButtons, which puts them in symbol index order.
     ''' </summary>
-    Friend WithEvents Btn_Sym0 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym1 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym17 As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonDiamond As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonTriangleUp As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonPentagonUToR As RENLEVO1.SplitButton
     Friend WithEvents Label137 As System.Windows.Forms.Label
-    Friend WithEvents Btn_Sym6 As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonTriangleLR As RENLEVO1.SplitButton
     Friend WithEvents Label138 As System.Windows.Forms.Label
-    Friend WithEvents Btn_Sym12 As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonTriangleDR As RENLEVO1.SplitButton
     Friend WithEvents Label139 As System.Windows.Forms.Label
     Friend WithEvents Label41 As System.Windows.Forms.Label
     Friend WithEvents Label140 As System.Windows.Forms.Label
     Friend WithEvents Label45 As System.Windows.Forms.Label
-    Friend WithEvents Btn_Sym100 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym11 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym99 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym7 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym98 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym18 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym97 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym16 As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonBarD As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonTriangleDL As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonBarR As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonTriangleUL As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonBarU As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonPentagonRToD As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonBarL As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonHexagonLToU As RENLEVO1.SplitButton
     Friend WithEvents Label44 As System.Windows.Forms.Label
-    Friend WithEvents Btn_Sym5 As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonTriangleLL As RENLEVO1.SplitButton
     Friend WithEvents Label123 As System.Windows.Forms.Label
-    Friend WithEvents Btn_Sym2 As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonTriangleDown As RENLEVO1.SplitButton
     Friend WithEvents Label126 As System.Windows.Forms.Label
-    Friend WithEvents Btn_Sym13 As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonHexagonUToR As RENLEVO1.SplitButton
     Friend WithEvents Label128 As System.Windows.Forms.Label
     Friend WithEvents Label36 As System.Windows.Forms.Label
     Friend WithEvents Label129 As System.Windows.Forms.Label
     Friend WithEvents Label37 As System.Windows.Forms.Label
     Friend WithEvents Label130 As System.Windows.Forms.Label
-    Friend WithEvents Btn_Sym10 As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonTriangleDD As RENLEVO1.SplitButton
     Friend WithEvents Label131 As System.Windows.Forms.Label
-    Friend WithEvents Btn_Sym8 As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonTriangleUR As RENLEVO1.SplitButton
     Friend WithEvents Label132 As System.Windows.Forms.Label
-    Friend WithEvents Btn_Sym19 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym90 As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonPentagonDToL As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonCurveHarpoonU As RENLEVO1.SplitButton
     Friend WithEvents Label33 As System.Windows.Forms.Label
-    Friend WithEvents Btn_Sym96 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym15 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym91 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym20 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym95 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym4 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym89 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym3 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym92 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym14 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym94 As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonCurveHarpoonL As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonHexagonDToL As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonCurveR As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonPentagonLToU As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonCurveL As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonTriangleRight As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonCurveU As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonTriangleLeft As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonCurveHarpoonR As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonHexagonRToD As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonCurveHarpoonD As RENLEVO1.SplitButton
     Friend WithEvents Label32 As System.Windows.Forms.Label
-    Friend WithEvents Btn_Sym93 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym9 As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonCurveD As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonTriangleDU As RENLEVO1.SplitButton
     Friend WithEvents Label133 As System.Windows.Forms.Label
     Friend WithEvents Label17 As System.Windows.Forms.Label
     Friend WithEvents Label134 As System.Windows.Forms.Label
@@ -81,13 +80,13 @@ Partial Public NotInheritable Class SymbolFormatFrm
     Friend WithEvents Label93 As System.Windows.Forms.Label
     Friend WithEvents Label136 As System.Windows.Forms.Label
     Friend WithEvents Label92 As System.Windows.Forms.Label
-    Friend WithEvents Btn_Sym88 As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonCircPlusBar As RENLEVO1.SplitButton
     Friend WithEvents Label91 As System.Windows.Forms.Label
-    Friend WithEvents Btn_Sym87 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym86 As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonCircPlus As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonCircXCross As RENLEVO1.SplitButton
     Friend WithEvents Label35 As System.Windows.Forms.Label
     Friend WithEvents Label88 As System.Windows.Forms.Label
-    Friend WithEvents Btn_Sym85 As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonCircX As RENLEVO1.SplitButton
     Friend WithEvents Label30 As System.Windows.Forms.Label
     Friend WithEvents Label89 As System.Windows.Forms.Label
     Friend WithEvents Label29 As System.Windows.Forms.Label
@@ -103,22 +102,22 @@ Partial Public NotInheritable Class SymbolFormatFrm
     Friend WithEvents Label34 As System.Windows.Forms.Label
     Friend WithEvents Label98 As System.Windows.Forms.Label
     Friend WithEvents Label31 As System.Windows.Forms.Label
-    Friend WithEvents Btn_Sym78 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym25 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym84 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym26 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym79 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym24 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym83 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym21 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym77 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym27 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym80 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym23 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym82 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym28 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym81 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym22 As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonSquirc As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonQuadrantUR As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonCircDot As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonQuadrantLR As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonPlus As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonZigLeftTop As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonCirc As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonZigTopRight As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonSquareVert As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonQuadrantLL As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonPlusRound As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonZigBottomLeft As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonPlusMinRound As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonQuadrantUL As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonPlusRounded As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonZigRightBottom As RENLEVO1.SplitButton
     Friend WithEvents Label99 As System.Windows.Forms.Label
     Friend WithEvents Label54 As System.Windows.Forms.Label
     Friend WithEvents Label100 As System.Windows.Forms.Label
@@ -127,30 +126,30 @@ Partial Public NotInheritable Class SymbolFormatFrm
     Friend WithEvents Label52 As System.Windows.Forms.Label
     Friend WithEvents Label102 As System.Windows.Forms.Label
     Friend WithEvents Label49 As System.Windows.Forms.Label
-    Friend WithEvents Btn_Sym76 As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonRectVertRounded As RENLEVO1.SplitButton
     Friend WithEvents Label103 As System.Windows.Forms.Label
-    Friend WithEvents Btn_Sym75 As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonRectHorz As RENLEVO1.SplitButton
     Friend WithEvents Label48 As System.Windows.Forms.Label
-    Friend WithEvents Btn_Sym74 As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonRectVert As RENLEVO1.SplitButton
     Friend WithEvents Label105 As System.Windows.Forms.Label
-    Friend WithEvents Btn_Sym73 As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonDiamondRounded As RENLEVO1.SplitButton
     Friend WithEvents Label46 As System.Windows.Forms.Label
     Friend WithEvents Label106 As System.Windows.Forms.Label
     Friend WithEvents Label40 As System.Windows.Forms.Label
     Friend WithEvents Label110 As System.Windows.Forms.Label
     Friend WithEvents Label27 As System.Windows.Forms.Label
-    Friend WithEvents Btn_Sym70 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym33 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym34 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym71 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym32 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym29 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym69 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym35 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym72 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym31 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym36 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym30 As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonXCrossRounded As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonQuadrantAxisU As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonQuadrantAxisR As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonXCrossMinRound As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonQuadrantOverlapU As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonQuadrantOverlapR As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonXCrossRound As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonQuadrantAxisD As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonDiamondRound As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonQuadrantOverlapL As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonQuadrantAxisL As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonQuadrantOverlapD As RENLEVO1.SplitButton
     Friend WithEvents Label112 As System.Windows.Forms.Label
     Friend WithEvents Label63 As System.Windows.Forms.Label
     Friend WithEvents Label114 As System.Windows.Forms.Label
@@ -167,22 +166,22 @@ Partial Public NotInheritable Class SymbolFormatFrm
     Friend WithEvents Label57 As System.Windows.Forms.Label
     Friend WithEvents Label121 As System.Windows.Forms.Label
     Friend WithEvents Label55 As System.Windows.Forms.Label
-    Friend WithEvents Btn_Sym62 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym37 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym68 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym41 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym63 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym42 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym67 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym40 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym61 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym43 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym64 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym39 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym66 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym44 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym65 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym38 As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonHorzR2rsharped As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonHalfURased As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonXCross As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonHalfUrasedAlt As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonHorzR3rsharped As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonHalfRrasedAlt As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonHorzMarrowedRight As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonHalfLRased As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonHorzR1rsharped As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonHalfDrasedAlt As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonHorzRarrowedLeft As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonHalfDRased As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonHorzMarrowedLeft As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonHalfLrasedAlt As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonHorzRarrowedRight As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonHalfRRased As RENLEVO1.SplitButton
     Friend WithEvents Label64 As System.Windows.Forms.Label
     Friend WithEvents Label87 As System.Windows.Forms.Label
     Friend WithEvents Label65 As System.Windows.Forms.Label
@@ -199,22 +198,22 @@ Partial Public NotInheritable Class SymbolFormatFrm
     Friend WithEvents Label81 As System.Windows.Forms.Label
     Friend WithEvents Label71 As System.Windows.Forms.Label
     Friend WithEvents Label80 As System.Windows.Forms.Label
-    Friend WithEvents Btn_Sym54 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym49 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym60 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym50 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym55 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym48 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym59 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym45 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym53 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym51 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym56 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym47 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym58 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym52 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym57 As RENLEVO1.SplitButton
-    Friend WithEvents Btn_Sym46 As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonVertRarrowedDown As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonVertRoundRased As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonHorzR3rased As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonVertRrased As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonVertRarrowedUp As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonVertRimmedArrowDownRound As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonHorzR2rased As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonVertWire As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonVertRtriangled As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonVertRectRased As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonVertMinArrowUp As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonVertRimmedArrowUpRound As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonHorzR1rased As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonVertRsharped As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonVertMinArrowDown As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonHorzWire As RENLEVO1.SplitButton
     Friend WithEvents Label72 As System.Windows.Forms.Label
     Friend WithEvents Label79 As System.Windows.Forms.Label
     Friend WithEvents Label73 As System.Windows.Forms.Label
@@ -258,7 +257,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
     Friend WithEvents Radio_SingleStyleWGroupFills As RENLEVO1.RadioButtonNC
     Friend WithEvents Panel_SingleStyleWGroupFills As RENLEVO1.PanelNC
     Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents Btn_Sym101 As RENLEVO1.SplitButton
+    Friend WithEvents SymbolButtonPolygon3 As RENLEVO1.SplitButton
     Friend WithEvents HeadingUnderline4 As RENLEVO1.HeadingUnderline
     Friend WithEvents Btn_ChangeAll As RENLEVO1.ButtonNC
     Friend WithEvents Panel_SymbolSize As RENLEVO1.PanelNC
