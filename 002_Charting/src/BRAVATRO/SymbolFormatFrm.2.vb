@@ -224,18 +224,18 @@ Partial Public NotInheritable Class SymbolFormatFrm
         If CType(sender, RadioButton).Checked Then
             ' All three panels are hidden first, so exactly one stays visible for the chosen
             ' format source.
-            GroupBox2.Visible = False
-            GroupBox3.Visible = False
-            GroupBox4.Visible = False
+            SingleBasePanel.Visible = False
+            MultiplePanel.Visible = False
+            GroupFormatPanel.Visible = False
             Select Case CType(sender, RadioButton).Name
-                Case radSingleBase.Name
-                    GroupBox2.Visible = True
+                Case SingleBaseRadio.Name
+                    SingleBasePanel.Visible = True
                     SymbolGroups.FormatSource = Enums._ObjectFormatSource.SingleBase
-                Case radMultiple.Name
-                    GroupBox3.Visible = True
+                Case MutipleRadio.Name
+                    MultiplePanel.Visible = True
                     SymbolGroups.FormatSource = Enums._ObjectFormatSource.Multiple
-                Case radGroup.Name
-                    GroupBox4.Visible = True
+                Case UseGroupPropsRadio.Name
+                    GroupFormatPanel.Visible = True
                     SymbolGroups.FormatSource = Enums._ObjectFormatSource.Group
             End Select
             DrawSample()

@@ -242,13 +242,13 @@ Partial Public NotInheritable Class SymbolFormatFrm
         Dim vname As String = CType(s, SpinBoxNC).Name
 
         'Set Max Radius for this group object
-        If vname = SplitSpinBoxNCMaxRadius.Name Then
+        If vname = XRadiusMaxNC.Name Then
             ' CInt rounds the Decimal value to the nearest whole number, with halves going to the
             ' even one, so 12.5 stores 12 and 13.5 stores 14.
-            SymbolGroups.RadiusPctMax = CInt(DirectCast(SplitSpinBoxNCMaxRadius, NumericUpDown).Value)
+            SymbolGroups.RadiusPctMax = CInt(DirectCast(XRadiusMaxNC, NumericUpDown).Value)
             'Set Min Radius for this group object
-        ElseIf vname = SplitSpinBoxNCMinRadius.Name Then
-            SymbolGroups.RadiusPctMin = CInt(DirectCast(SplitSpinBoxNCMinRadius, NumericUpDown).Value)
+        ElseIf vname = XRadiusMinNC.Name Then
+            SymbolGroups.RadiusPctMin = CInt(DirectCast(XRadiusMinNC, NumericUpDown).Value)
         End If
         DoDraw()
     End Sub

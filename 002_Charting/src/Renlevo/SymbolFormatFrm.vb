@@ -226,7 +226,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
     ''' A Windows Forms timer raises Tick on the UI thread, so a Tick handler can touch controls
     ''' without Invoke. A slow handler freezes the dialog until it returns.
     ''' </summary>
-    Friend WithEvents Timer1 As System.Windows.Forms.Timer
+    Friend WithEvents FormatTimer As System.Windows.Forms.Timer
     Friend WithEvents HeadingUnderline1 As RENLEVO1.HeadingUnderline
     Friend WithEvents TabControlNC1 As RENLEVO1.TabControlNC
     Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
@@ -240,22 +240,22 @@ Partial Public NotInheritable Class SymbolFormatFrm
     Friend WithEvents TabPage5 As System.Windows.Forms.TabPage
     Friend WithEvents PanelNC6 As RENLEVO1.PanelNC
     Friend WithEvents PanelNC7 As RENLEVO1.PanelNC
-    Friend WithEvents Panel_MultipleSymbolFormat As RENLEVO1.PanelNC
+    Friend WithEvents MultiplePanel As RENLEVO1.PanelNC
     Friend WithEvents PanelNC9 As RENLEVO1.PanelNC
     Friend WithEvents PanelNC10 As RENLEVO1.PanelNC
-    Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
+    Friend WithEvents FormatSplitContainer As System.Windows.Forms.SplitContainer
     Friend WithEvents PanelBlueBorder3 As RENLEVO1.PanelBlueBorder
     Friend WithEvents PanelNC17 As RENLEVO1.PanelNC
     Friend WithEvents RichTextBox_Notes As System.Windows.Forms.RichTextBox
-    Friend WithEvents Panel_SingleSymbolFormat As RENLEVO1.PanelNC
+    Friend WithEvents SingleBasePanel As RENLEVO1.PanelNC
     Friend WithEvents Label5 As System.Windows.Forms.Label
     Friend WithEvents HeadingUnderline2 As RENLEVO1.HeadingUnderline
     Friend WithEvents PanelNC12 As RENLEVO1.PanelNC
-    Friend WithEvents Radio_MultipleSymbols As RENLEVO1.RadioButtonNC
-    Friend WithEvents Radio_SingleSymbol As RENLEVO1.RadioButtonNC
+    Friend WithEvents MutipleRadio As RENLEVO1.RadioButtonNC
+    Friend WithEvents SingleBaseRadio As RENLEVO1.RadioButtonNC
     Friend WithEvents HeadingUnderline3 As RENLEVO1.HeadingUnderline
-    Friend WithEvents Radio_SingleStyleWGroupFills As RENLEVO1.RadioButtonNC
-    Friend WithEvents Panel_SingleStyleWGroupFills As RENLEVO1.PanelNC
+    Friend WithEvents UseGroupPropsRadio As RENLEVO1.RadioButtonNC
+    Friend WithEvents GroupFormatPanel As RENLEVO1.PanelNC
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents SymbolButtonPolygon3 As RENLEVO1.SplitButton
     Friend WithEvents HeadingUnderline4 As RENLEVO1.HeadingUnderline
@@ -263,18 +263,18 @@ Partial Public NotInheritable Class SymbolFormatFrm
     Friend WithEvents Panel_SymbolSize As RENLEVO1.PanelNC
     Friend WithEvents HeadingUnderline5 As RENLEVO1.HeadingUnderline
     Friend WithEvents Label4 As System.Windows.Forms.Label
-    Friend WithEvents Spin_MaxPctSize As RENLEVO1.SpinBoxNC
+    Friend WithEvents XRadiusMaxNC As RENLEVO1.SpinBoxNC
     Friend WithEvents Label3 As System.Windows.Forms.Label
-    Friend WithEvents Spin_MinPctSize As RENLEVO1.SpinBoxNC
+    Friend WithEvents XRadiusMinNC As RENLEVO1.SpinBoxNC
     Friend WithEvents PanelMenuStrip As RENLEVO1.PanelNC
     Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
     Friend WithEvents Menu_File As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents Menu_LoadFills As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents Menu_SaveFills As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents Menu_ResetSymbolsDefaults As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnOpenExistingRenlevoFillFormatScreen As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnSaveAsNewRenlevoFillFormatScreen As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnInitializeAll As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
-    Friend WithEvents Menu_LoadSymbols As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents Menu_SaveSymbols As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnOpenExistingRenlevoScreen As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btnSaveAsNewRenlevoFormatScreen As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents Btn_CopyToDefaults As RENLEVO1.ButtonNC
     Friend WithEvents Menu_LoadFactory As System.Windows.Forms.ToolStripMenuItem
