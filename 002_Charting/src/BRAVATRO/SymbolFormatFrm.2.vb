@@ -47,7 +47,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                         End If
                     Next i
                     ' The sample is drawn once, after every group has been replaced.
-                    DrawSample()
+                    DoDraw()
 
                 Case btnOpenExistingRenlevoScreen.Name
                     OpenFileDialog1 = New OpenFileDialog()
@@ -82,7 +82,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                                         End If
                                     End If
                                 Next i
-                                DrawSample()
+                                DoDraw()
                             End Using
                         End If
                     End With
@@ -143,7 +143,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                             End If
                         End If
                     Next i
-                    DrawSample()
+                    DoDraw()
 
                 Case btnOpenExistingRenlevoFillFormatScreen.Name
                     OpenFileDialog2 = New OpenFileDialog()
@@ -177,7 +177,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                                         End If
                                     End If
                                 Next i
-                                DrawSample()
+                                DoDraw()
                             End Using
                         End If
                     End With
@@ -238,7 +238,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                     GroupFormatPanel.Visible = True
                     SymbolGroups.FormatSource = Enums._ObjectFormatSource.Group
             End Select
-            DrawSample()
+            DoDraw()
         End If
     End Sub
 
@@ -258,7 +258,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
             LineRenderer.ApplyPresetSymbol(ComboBox1.SelectedIndex + 1, SymbolGroups.Group(SymbolGroups.Grp))
             AxisRangeCalculator.DrawSymbolImage(3, LineRenderer.GetCurrentSymbol(SymbolGroups), _formatButtons(SymbolGroups.Grp).Image)
         End If
-        DrawSample()
+        DoDraw()
     End Sub
 End Class
 End Namespace

@@ -84,10 +84,10 @@ Partial Public NotInheritable Class SymbolFormatFrm
 
         For i = 0 To ReportSettings.LastSymbolIndex
             If UseSingleBase = True Then
-                ThisSym = LineRenderer.GetThisSymbol(i, SymbolGroups)
+                ThisSym = LineRenderer.GetCurrentSymbol(i, SymbolGroups)
                 AxisRangeCalculator.DrawSymbolImage(3, ThisSym, _formatButtons(i).Image)
             Else
-                ThisSym = LineRenderer.GetThisSymbol(i, SymbolGroups)
+                ThisSym = LineRenderer.GetCurrentSymbol(i, SymbolGroups)
                 AxisRangeCalculator.DrawSymbolImage(3, ThisSym, _formatButtons(i).Image)
             End If
             ' Pumps messages every 12 buttons (at 0, 12, 24 ...) so the window stays responsive
