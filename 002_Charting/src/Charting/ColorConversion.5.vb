@@ -247,7 +247,7 @@ Partial Module ColorConversion
             Case StringTable2.GetText(532665)
             Case StringTable2.GetText(532670)
             Case StringTable2.GetText(532677)
-                CallByName(CObj(frm.Controls(StringTable2.GetText(532647)))(Index), StringTable2.GetText(532579), CallType.Let, System.Drawing.ColorTranslator.FromOle(ReportSettings.StandardColors(15)))
+                CallByName(CObj(frm.Controls(StringTable2.GetText(532647)))(Index), StringTable2.GetText(532579), CallType.Let, ReportSettings.StandardColors(15))
                 System.Windows.Forms.Application.DoEvents()
                 tmpTime = VB.Timer
                 For IntVar = 1 To 1000000
