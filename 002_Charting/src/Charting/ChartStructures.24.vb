@@ -594,7 +594,7 @@ Namespace Charting
                     BorderWidth = 0 'No border
 
                     Shape.Value = -3
-                    ' A pattern fill in NewColor, unlike the solid fill of ordinary symbols.
+                    ' A round gradient from NewColor to white centred at 31%, 30% of the dot, unlike the solid fill of ordinary symbols.
                     Fill.Pref(FillClassType.Pattern, 0, 31, 30, NewColor, -1)
 
                 Else
