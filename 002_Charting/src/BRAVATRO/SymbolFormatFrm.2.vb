@@ -67,8 +67,8 @@ Partial Public NotInheritable Class SymbolFormatFrm
                             Using myTextReader As New StreamReader(.FileName)
                                 MyFileData = myTextReader.ReadToEnd()
                                 ' The file holds encoded text and must be decoded before parsing.
-                                ' It is written by SymbolFileCodec.EncodeText in the save branch.
-                                TempCurrentSymbol.ParseSymbol(SymbolFileCodec.DecodeText(MyFileData))
+                                ' It is written by SymbolFileCodec.Compress in the save branch.
+                                TempCurrentSymbol.ParseSymbol(SymbolFileCodec.Decompress(MyFileData))
                                 ' The loaded list must supply entries 0 through
                                 ' LastGraphElementIndex.
                                 For i = 0 To ReportSettings.LastGraphElementIndex
@@ -119,7 +119,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                                 For i = 0 To TempSymbolGroups.Count2
                                     TempSymbolGroups.Symbols2(i) = CType(SymbolGroups.Group(i).Clone(), SymbolStructure)
                                 Next i
-                                mySreamWriter.Write(SymbolFileCodec.EncodeText(TempSymbolGroups.Serialize()))
+                                mySreamWriter.Write(SymbolFileCodec.Compress(TempSymbolGroups.Serialize()))
                             End Using
                         End If
                     End With
@@ -160,7 +160,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                             ReportSettings.GeneralDataDirectory = FileHelpers.GetParentPath(.FileName)
                             Using reader As New StreamReader(.FileName)
                                 MyFileData = reader.ReadToEnd()
-                                TempFunctions.ParseText(SymbolFileCodec.DecodeText(MyFileData))
+                                TempFunctions.ParseText(SymbolFileCodec.Decompress(MyFileData))
                                 For i = 0 To ReportSettings.LastGraphElementIndex
                                     SymbolGroups.Grp = i
                                     ' Only Fill is replaced here. The shape and other symbol
@@ -205,7 +205,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                                 For i = 0 To TempFills.ItemCount
                                     TempFills.Fills(i) = CType(SymbolGroups.Group(i).Fill.Clone(), FillStructure)
                                 Next i
-                                mySreamWriter.Write(SymbolFileCodec.EncodeText(TempFills.Serialize()))
+                                mySreamWriter.Write(SymbolFileCodec.Compress(TempFills.Serialize()))
                             End Using
                         End If
                     End With

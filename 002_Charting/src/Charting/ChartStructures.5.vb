@@ -507,6 +507,16 @@ Partial Module ChartStructures
 
         End Sub
 
+        ''' <summary>The text ParseText reads: version, count, then each fill, separated by FillListDelimiter.</summary>
+        Friend Function Serialize() As String
+            Dim D As String = Tolerances.FillListDelimiter
+            Dim S As String = Me.Version3.ToString & D & Me.ItemCount.ToString
+            For I As Integer = 0 To Me.ItemCount
+                S = S & D & Me.Fills(I).Serialize()
+            Next
+            Return S
+        End Function
+
         Friend Sub ParseText(ByVal Rec As String)
             Dim I As Integer
             Dim FldNum As Integer
@@ -559,6 +569,16 @@ Partial Module ChartStructures
 
     Partial Public Structure SymbolList
         Implements ICloneable
+        ''' <summary>The text ParseSymbol reads: version, highest index, then each symbol, separated by SymbolSeparator.</summary>
+        Friend Function Serialize() As String
+            Dim D As String = ReportSettings.SymbolSeparator
+            Dim S As String = Me.Version2.ToString & D & Me.Count2.ToString
+            For I As Integer = 0 To CInt(Me.Count2)
+                S = S & D & Me.Symbols2(I).SerializeToString()
+            Next
+            Return S
+        End Function
+
 
         Public Version2 As Integer
         Public Count2 As Integer
