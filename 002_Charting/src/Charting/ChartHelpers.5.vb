@@ -108,6 +108,18 @@ Partial Module ChartHelpers
         frm = Nothing
 
     End Sub
+    ''' <summary>
+    ''' EditFill for a single colour: the colour is edited as a solid fill and comes back as that
+    ''' fill's colour; on Cancel it stays as passed in.
+    ''' </summary>
+    Sub EditColor(ByRef btn As System.Windows.Forms.Button, ByRef color As System.Drawing.Color, ByVal count As Integer)
+
+        Dim fill As ChartStructures.FillStructure
+        fill.Initialize(color)
+        EditFill(btn, fill, count)
+        color = fill.SolidColor
+
+    End Sub
     Sub EditGradient(ByRef btn As System.Windows.Forms.Button, ByRef gradient As ChartStructures.GradientStructure, ByVal count As Integer)
 
         Dim frm As BRAVATRO.GradientFrm = AppContext.ChartFormFactory.GradientFrm
@@ -184,15 +196,15 @@ Partial Module ChartHelpers
         ' texts the form already has.
         Select Case index
             Case 1
-                frm.FirstOption.Text = StringTable2.GetText(538172)
-                frm.SecondOption.Text = StringTable2.GetText(538253)
+                frm.ConstantRadio.Text = StringTable2.GetText(538172)
+                frm.DataRadio.Text = StringTable2.GetText(538253)
                 frm.CaptionLabel.Text = StringTable2.GetText(496141)
                 frm.FirstValueEdit.Label.Text = StringTable2.GetText(538354)
                 frm.SecondValueEdit.Label.Text = StringTable2.GetText(538377)
                 frm.ThirdValueEdit.Label.Text = StringTable2.GetText(538420)
             Case 2
-                frm.FirstOption.Text = StringTable2.GetText(538465)
-                frm.SecondOption.Text = StringTable2.GetText(538538)
+                frm.ConstantRadio.Text = StringTable2.GetText(538465)
+                frm.DataRadio.Text = StringTable2.GetText(538538)
                 frm.CaptionLabel.Text = StringTable2.GetText(64366)
                 frm.FirstValueEdit.Label.Text = StringTable2.GetText(538631)
                 frm.SecondValueEdit.Label.Text = StringTable2.GetText(538650)
