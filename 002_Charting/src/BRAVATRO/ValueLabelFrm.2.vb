@@ -77,7 +77,7 @@ Partial Public NotInheritable Class ValueLabelFrm
             ' With formulas and auto calculation off, cell contents are kept as entered values.
             .AutoCalculation = False
             .AutoUpdateNotes = False
-            .DefaultStyle.CellType = Charting.AppContext.ChartFormFactory.GetMainForm().SpreadCellType
+            .DefaultStyle.CellType = Charting.AppContext.ChartFormFactory.GetMainForm().ColumnCell
         End With
         ExportHelpers.ConfigureKeyBindings(Me.SpreadControl, False)
 		
@@ -187,8 +187,8 @@ Partial Public NotInheritable Class ValueLabelFrm
                     NewLabel = BuildValueLabelString()
 
                 Case ImportSettings.LabelSource.ListColumn
-                    If Charting.AppContext.ChartFormFactory.GetMainForm().VarList2.VarCount >= 1 And Me.ListNamesBox.SelectedIndex >= 1 Then
-                        NewLabel = StringTable2.GetText(175446) & Charting.AppContext.ChartFormFactory.GetMainForm().VarList2.Vars(Me.ListNamesBox.SelectedIndex).Name & StringTable2.GetText(36886)
+                    If Charting.AppContext.ChartFormFactory.GetMainForm().WorkbookState.LabelCount >= 1 And Me.ListNamesBox.SelectedIndex >= 1 Then
+                        NewLabel = StringTable2.GetText(175446) & Charting.AppContext.ChartFormFactory.GetMainForm().WorkbookState.LabelLists(Me.ListNamesBox.SelectedIndex).Name & StringTable2.GetText(36886)
                     Else
                         ' An empty label removes any value label from the column.
                         NewLabel = ""
@@ -239,9 +239,9 @@ Partial Public NotInheritable Class ValueLabelFrm
                     SetScreenInputState(1)
                     _inputKind = ImportSettings.LabelSource.ListColumn
                     ' Index 0 of ListNamesBox is never used as a source column. The same index is used
-                    ' directly into VarList2.Vars.
-                    If Charting.AppContext.ChartFormFactory.GetMainForm().VarList2.VarCount >= 1 And Me.ListNamesBox.SelectedIndex >= 1 Then
-                        PutListOnSheet(Charting.AppContext.ChartFormFactory.GetMainForm().VarList2.Vars(Me.ListNamesBox.SelectedIndex))
+                    ' directly into WorkbookState.LabelLists.
+                    If Charting.AppContext.ChartFormFactory.GetMainForm().WorkbookState.LabelCount >= 1 And Me.ListNamesBox.SelectedIndex >= 1 Then
+                        PutListOnSheet(Charting.AppContext.ChartFormFactory.GetMainForm().WorkbookState.LabelLists(Me.ListNamesBox.SelectedIndex))
                         ListLabel.Text = StringTable2.GetText(275789) & FormatHelpers.StripQuotes(CStr(Me.ListNamesBox.SelectedItem), False) & StringTable2.GetText(318739)
                     Else
                         ListLabel.Text = StringTable2.GetText(317775)

@@ -61,8 +61,8 @@ Partial Public NotInheritable Class ValueLabelFrm
                 LabelHelpers.AddValueLabelList(name)
                 ' AddValueLabelList places the new list at index Cnt, so the sheet contents are
                 ' copied into that last entry.
-                ReadSheetIntoLabelList(GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt))
-                Dim Item As Integer = ListNamesBox.Items.Add(GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt).Name)
+                ReadSheetIntoLabelList(GrdF.WorkbookState.LabelLists(GrdF.WorkbookState.LabelCount))
+                Dim Item As Integer = ListNamesBox.Items.Add(GrdF.WorkbookState.LabelLists(GrdF.WorkbookState.LabelCount).Name)
             Else
                 Dim d = MessageBox.Show(StringTable2.GetText(319379), StringTable2.GetText(319537), MessageBoxButtons.OK, MessageBoxIcon.Error)
                 CancelButton.PerformClick()
@@ -82,8 +82,8 @@ Partial Public NotInheritable Class ValueLabelFrm
 
         ' varnames is filled from index 1. At most five names are listed, and one extra line is
         ' added when more variables use the list.
-        FindMatchingLabels(GrdF.WorkbookState.Labels(Pos).Name, count, varnames)
-        Title = StringTable2.GetText(319572) & FormatHelpers.AddQuotes(GrdF.WorkbookState.Labels(Pos).Name, False) & StringTable2.GetText(269294)
+        FindMatchingLabels(GrdF.WorkbookState.LabelLists(Pos).Name, count, varnames)
+        Title = StringTable2.GetText(319572) & FormatHelpers.AddQuotes(GrdF.WorkbookState.LabelLists(Pos).Name, False) & StringTable2.GetText(269294)
         Msg = StringTable2.GetText(319621)
         Msg = Msg & StringTable2.GetText(319708)
         Msg = Msg & StringTable2.GetText(319852)
@@ -112,18 +112,18 @@ Partial Public NotInheritable Class ValueLabelFrm
 
             ' Each later entry is shifted down one slot as a clone, so no two slots refer to the
             ' same list object. Slot Cnt is then dropped by the ReDim below.
-            For J As Integer = Pos To GrdF.WorkbookState.Cnt - 1
-                GrdF.WorkbookState.Labels(J) = CType(GrdF.WorkbookState.Labels(J + 1).Clone(), ImportSettings.ValueLabelListType)
+            For J As Integer = Pos To GrdF.WorkbookState.LabelCount - 1
+                GrdF.WorkbookState.LabelLists(J) = CType(GrdF.WorkbookState.LabelLists(J + 1).Clone(), ImportSettings.ValueLabelListType)
             Next J
 
-            GrdF.WorkbookState.Cnt = GrdF.WorkbookState.Cnt - 1
-            ReDim Preserve GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt)
+            GrdF.WorkbookState.LabelCount = GrdF.WorkbookState.LabelCount - 1
+            ReDim Preserve GrdF.WorkbookState.LabelLists(GrdF.WorkbookState.LabelCount)
             Dim NewPos As Integer
             ' If the last entry was deleted, the selection moves to the new last entry. Otherwise
             ' it stays at Pos, which now holds the entry that followed. For example, with Cnt = 4
             ' and Pos = 4, Cnt becomes 3 and NewPos is 3.
-            If Pos = GrdF.WorkbookState.Cnt + 1 Then
-                NewPos = GrdF.WorkbookState.Cnt
+            If Pos = GrdF.WorkbookState.LabelCount + 1 Then
+                NewPos = GrdF.WorkbookState.LabelCount
             Else
                 NewPos = Pos
             End If
@@ -132,7 +132,7 @@ Partial Public NotInheritable Class ValueLabelFrm
             ListNamesBox.Items.RemoveAt(Pos - _arrayBase)
             ListNamesBox.SelectedIndex = NewPos - _arrayBase
             UpdateButtonsEnabled()
-            GrdF.WorkbookState.Modified = True
+            GrdF.WorkbookState.IsTruncated = True
         End If
     End Sub
 
@@ -144,26 +144,26 @@ Partial Public NotInheritable Class ValueLabelFrm
         Dim Pos As Integer = ListNamesBox.SelectedIndex + _arrayBase
         ' The array grows by one, and a clone of the selected list goes into the new last slot
         ' before its name is chosen.
-        GrdF.WorkbookState.Cnt = GrdF.WorkbookState.Cnt + 1
-        ReDim Preserve GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt)
-        GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt) = CType(GrdF.WorkbookState.Labels(Pos).Clone(), ImportSettings.ValueLabelListType)
+        GrdF.WorkbookState.LabelCount = GrdF.WorkbookState.LabelCount + 1
+        ReDim Preserve GrdF.WorkbookState.LabelLists(GrdF.WorkbookState.LabelCount)
+        GrdF.WorkbookState.LabelLists(GrdF.WorkbookState.LabelCount) = CType(GrdF.WorkbookState.LabelLists(Pos).Clone(), ImportSettings.ValueLabelListType)
         ' J counts up from 1 until the built name is free, so the first free numbered variant of
         ' the original name is used.
         Do
-            name = StringTable2.GetText(320769) & CStr(J) & StringTable2.GetText(320780) & GrdF.WorkbookState.Labels(Pos).Name & StringTable2.GetText(36886)
+            name = StringTable2.GetText(320769) & CStr(J) & StringTable2.GetText(320780) & GrdF.WorkbookState.LabelLists(Pos).Name & StringTable2.GetText(36886)
             If LabelHelpers.IsLabelNameFree(name, 0) Then Exit Do
             J = J + 1
         Loop
-        GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt).Name = name
-        Dim Item = ListNamesBox.Items.Add(GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt).Name)
-        GrdF.WorkbookState.Modified = True
+        GrdF.WorkbookState.LabelLists(GrdF.WorkbookState.LabelCount).Name = name
+        Dim Item = ListNamesBox.Items.Add(GrdF.WorkbookState.LabelLists(GrdF.WorkbookState.LabelCount).Name)
+        GrdF.WorkbookState.IsTruncated = True
     End Sub
 
 
     Private Sub EditLabelClick(sender As System.Object, e As System.EventArgs) Handles RenameListButton.Click
         Dim Pos As Integer = ListNamesBox.SelectedIndex + _arrayBase
         Dim MyResponse As System.Windows.Forms.DialogResult
-        With AppContext.ChartFormFactory.ActiveForm().WorkbookState.Labels(Pos)
+        With AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelLists(Pos)
             Dim Name As String = .Name
             Dim Proceed = True
             Dim count As Integer
@@ -210,7 +210,7 @@ Partial Public NotInheritable Class ValueLabelFrm
                         If Not LabelHelpers.LabelNameExists(Pos, Name) Then
                             .Name = Name
                             ListNamesBox.Items(Pos - _arrayBase) = .Name
-                            AppContext.ChartFormFactory.ActiveForm().WorkbookState.Modified = True
+                            AppContext.ChartFormFactory.ActiveForm().WorkbookState.IsTruncated = True
                             Exit Do
                         End If
 
@@ -234,10 +234,10 @@ Partial Public NotInheritable Class ValueLabelFrm
             ' new entry and then confirms the form.
             If Not LabelHelpers.LabelNameExists(0, name) Then
                 LabelHelpers.AddValueLabelList(name)
-                Dim Item = ListNamesBox.Items.Add(GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt).Name)
-                ListNamesBox.SelectedItem = GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt).Name
+                Dim Item = ListNamesBox.Items.Add(GrdF.WorkbookState.LabelLists(GrdF.WorkbookState.LabelCount).Name)
+                ListNamesBox.SelectedItem = GrdF.WorkbookState.LabelLists(GrdF.WorkbookState.LabelCount).Name
                 UpdateButtonsEnabled()
-                GrdF.WorkbookState.Modified = True
+                GrdF.WorkbookState.IsTruncated = True
                 OkButton.PerformClick()
             Else
                 Dim d = MessageBox.Show(StringTable2.GetText(319379), StringTable2.GetText(319537), MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -253,7 +253,7 @@ Partial Public NotInheritable Class ValueLabelFrm
         ' in the sheet. With _arrayBase = 1, SelectedIndex 0 shows Labels(1), and SelectedIndex -1
         ' (no selection) maps to 0 and clears the sheet instead.
         If ListNamesBox.SelectedIndex >= 1 - _arrayBase Then
-            Call PutListOnSheet(AppContext.ChartFormFactory.ActiveForm().WorkbookState.Labels(ListNamesBox.SelectedIndex + _arrayBase))
+            Call PutListOnSheet(AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelLists(ListNamesBox.SelectedIndex + _arrayBase))
             ListLabel.Text = StringTable2.GetText(275789) & FormatHelpers.AddQuotes(CStr(ListNamesBox.SelectedItem), False) & StringTable2.GetText(318739)
         Else
 

@@ -158,15 +158,15 @@ Partial Public NotInheritable Class VarSelFrm
             Case ValueModule.DataKind.Ascending2
                 Dim CellType As New ValueModule.ComboCellType(cellLabel, CurrCol)
                 fpunit_Sheet2.Columns(CurrCol - 1).CellType = CellType
-                fpunit_Sheet2.Columns(CurrCol - 1).Editor = AppContext.ChartFormFactory.GetMainForm().ComboEditor
+                fpunit_Sheet2.Columns(CurrCol - 1).Editor = AppContext.ChartFormFactory.GetMainForm().ColumnEditor
             Case ValueModule.DataKind.Text2
                 Dim CellType As New ImportSettings.ImportState(CurrCol)
                 fpunit_Sheet2.Columns(CurrCol - 1).CellType = CellType
-                fpunit_Sheet2.Columns(CurrCol - 1).Editor = AppContext.ChartFormFactory.GetMainForm().TextEditor
+                fpunit_Sheet2.Columns(CurrCol - 1).Editor = AppContext.ChartFormFactory.GetMainForm().ExportOptions
             Case ValueModule.DataKind.Date2
                 Dim CellType As New ImportSettings.CheckCellType(cellLabel, CurrCol)
                 fpunit_Sheet2.Columns(CurrCol - 1).CellType = CellType
-                fpunit_Sheet2.Columns(CurrCol - 1).Editor = AppContext.ChartFormFactory.GetMainForm().CheckEditor
+                fpunit_Sheet2.Columns(CurrCol - 1).Editor = AppContext.ChartFormFactory.GetMainForm().RowFilterState
         End Select
 
     End Sub

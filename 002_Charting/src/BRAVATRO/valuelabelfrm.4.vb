@@ -77,12 +77,12 @@ Partial Public NotInheritable Class ValueLabelFrm
         ' Element 0 stays Nothing, so the first sorted value is compared with "" and is kept
         ' unless it is itself empty.
         Dim Values(0) As Object
-        Dim RowCount As Integer = AppContext.ChartFormFactory.GetMainForm().DataSheet().NonEmptyRowCount
+        Dim RowCount As Integer = AppContext.ChartFormFactory.GetMainForm().DataSheet.NonEmptyRowCount
         LastRow = ExportHelpers.FindLastFilledRow(ColumnIndex, RowCount)
         ReDim Values(LastRow)
         Count = LastRow
         For N As Integer = 1 To LastRow
-            Values(N) = ExportHelpers.GetCellValue(AppContext.ChartFormFactory.GetMainForm().DataSheet(), N, ColumnIndex)
+            Values(N) = ExportHelpers.GetCellValue(AppContext.ChartFormFactory.GetMainForm().DataSheet, N, ColumnIndex)
         Next
         RankUtilities.SortValues(ValueModule.DataKind.Ascending2, Count, Values)
         SpreadSheet.ClearRange(0, 0, SpreadSheet.NonEmptyRowCount, 1, True)
@@ -160,13 +160,13 @@ Partial Public NotInheritable Class ValueLabelFrm
     End Function
 
     Public Sub EditValueLabelList(ByVal Index As Integer)
-        Dim I As New ValueLabelFrm(_currentIndex, AppContext.ChartFormFactory.GetMainForm().ValueLabels.List(Index), Me)
+        Dim I As New ValueLabelFrm(_currentIndex, AppContext.ChartFormFactory.GetMainForm().WorkbookState.LabelLists(Index), Me)
         If I.ShowDialog() = Windows.Forms.DialogResult.OK Then
             ' The project receives the result of Clone, not the dialog's own list object. The
             ' dialog is disposed whether or not OK was pressed.
-            AppContext.ChartFormFactory.GetMainForm().ValueLabels.List(Index) = I._valueLabelList.Clone
+            AppContext.ChartFormFactory.GetMainForm().WorkbookState.LabelLists(Index) = I._valueLabelList.Clone
             PutListOnSheet(I._valueLabelList)
-            AppContext.ChartFormFactory.GetMainForm().ValueLabels.Changed = True
+            AppContext.ChartFormFactory.GetMainForm().WorkbookState.IsTruncated = True
         End If
         I.Dispose()
     End Sub
@@ -268,7 +268,7 @@ Partial Public NotInheritable Class ValueLabelFrm
                 SpreadControl.SelectionBlockOptions = FarPoint.Win.Spread.SelectionBlockOptions.Cells Or FarPoint.Win.Spread.SelectionBlockOptions.Rows Or FarPoint.Win.Spread.SelectionBlockOptions.Columns Or FarPoint.Win.Spread.SelectionBlockOptions.Sheet
                 SpreadSheet.Columns(0).BackColor = Color.White
                 SpreadSheet.Columns(1).BackColor = Color.White
-                SpreadControl.Skin = AppContext.ChartFormFactory.GetMainForm().MainSpread().Skin
+                SpreadControl.Skin = AppContext.ChartFormFactory.GetMainForm().ActiveSpread().Skin
                 SpreadControl.SetCursor(CursorType.Normal, Nothing)
                 SpreadSheet.ActiveColumnIndex = 0
                 SpreadSheet.ActiveRowIndex = 0
@@ -294,7 +294,7 @@ Partial Public NotInheritable Class ValueLabelFrm
     Private Sub UpdateButtonsEnabled()
         ' With _arrayBase 0 a selected index of at least 1 is required, and with 1 any selection
         ' from 0 up. And evaluates both sides.
-        If AppContext.ChartFormFactory.GetMainForm().ValueLabels.NumberOfLists >= 1 And ListNamesBox.SelectedIndex >= 1 - _arrayBase Then
+        If AppContext.ChartFormFactory.GetMainForm().WorkbookState.LabelCount >= 1 And ListNamesBox.SelectedIndex >= 1 - _arrayBase Then
             EditListButton.Enabled = True
             RenameListButton.Enabled = True
             DeleteListButton.Enabled = True
