@@ -151,7 +151,7 @@ Partial Public NotInheritable Class ValueLabelFrm
         ' the original name is used.
         Do
             name = StringTable2.GetText(320769) & CStr(J) & StringTable2.GetText(320780) & GrdF.WorkbookState.LabelLists(Pos).Name & StringTable2.GetText(36886)
-            If LabelHelpers.IsLabelNameFree(name, 0) Then Exit Do
+            If Not LabelHelpers.LabelNameExists(0, name) Then Exit Do
             J = J + 1
         Loop
         GrdF.WorkbookState.LabelLists(GrdF.WorkbookState.LabelCount).Name = name

@@ -63,9 +63,9 @@ Partial Public NotInheritable Class ValueLabelFrm
 								CurrentRow = 1
 								Dim LName As String = File_Info.LabelLists(I).Name & StringTable2.GetText(322027) & FormatHelpers.JustFile(InfoString.Name(6), True)
 								' Each clash bumps a counter, starting at 2, until
-								' Is_Free_Label_Name accepts the name. The counter goes between
+								' LabelNameExists finds no list of that name. The counter goes between
 								' the saved name and the file suffix.
-								Do Until LabelHelpers.Is_Free_Label_Name(LName, 0)
+								Do While LabelHelpers.LabelNameExists(0, LName)
 									CurrentRow = CurrentRow + 1
 									LName = File_Info.LabelLists(I).Name & StringTable2.GetText(77092) & CurrentRow & StringTable2.GetText(322027) & FormatHelpers.JustFile(InfoString.Name(6), True)
 								Loop

@@ -19,7 +19,7 @@ Partial Public NotInheritable Class ValueLabelFrm
             Else
                 ' An empty temporary file is created so the lookup has an existing file to work
                 ' from. It is deleted straight after, whatever the lookup returns.
-                Dim FileName As String = LabelHelpers.GetTempFileName()
+                Dim FileName As String = Path.GetTempFileName()
                 Dim F As FileStream = File.Create(FileName)
                 F.Close()
                 ' The buffer starts with a capacity of 260 characters. It is still empty
