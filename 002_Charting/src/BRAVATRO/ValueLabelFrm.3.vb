@@ -55,7 +55,7 @@ Partial Public NotInheritable Class ValueLabelFrm
 
     Private Sub AddLabelClick(sender As System.Object, e As System.EventArgs) Handles SaveAsListButton.Click
         Dim GrdF As GridForm = AppContext.ChartFormFactory.ActiveForm()
-        Dim name As String = LabelHelpers.NewLabelName()
+        Dim name As String = LabelHelpers.NextValueLabelName()
         If EditNameDescFrm.DoEdit(name, StringTable2.GetText(319331), StringTable2.GetText(319352), Me) = System.Windows.Forms.DialogResult.OK Then
             If Not LabelHelpers.LabelNameExists(0, name) Then
                 LabelHelpers.AddValueLabelList(name)
@@ -227,7 +227,7 @@ Partial Public NotInheritable Class ValueLabelFrm
 
     Private Sub InsertLabelClick(sender As System.Object, e As System.EventArgs) Handles NewListButton.Click
         Dim GrdF As GridForm = AppContext.ChartFormFactory.ActiveForm()
-        Dim name As String = LabelHelpers.NewLabelName()
+        Dim name As String = LabelHelpers.NextValueLabelName()
         If EditNameDescFrm.DoEdit(name, StringTable2.GetText(319331), StringTable2.GetText(319352), Me) = System.Windows.Forms.DialogResult.OK Then
 
             ' Unlike AddLabelClick, this does not copy the sheet into the new list. It selects the
