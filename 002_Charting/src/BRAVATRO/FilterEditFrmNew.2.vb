@@ -29,20 +29,20 @@ Partial Public NotInheritable Class FilterEditFrmNew
         AppHelpers.PositionForm(AppHelpers.FormPosition.CenterParent, pForm, Me)
 
         Me.Text = "Filter Cases Using Advanced Expression"
-        Me.lblInstructions.Text = "Enter a simple logical expression for filtering cases. The expression should be written using plain boolean algebra."
-        Me.lblCombine.Text = ""
-        Me.rbAnd.Text = "AND"
-        Me.rbOr.Text = "OR"
-        Me.rbAnd.Tag = 652
-        Me.rbOr.Tag = 652
-        Me.rbAnd.Left = lblCombine.Right + 25
-        Me.rbOr.Left = rbAnd.Left
-        Me.lblSelectComparison.Text = "Select The Comparison"
-        Me.lbFilterConditions.Tag = 654
+        Me.Label_FilterHeading.Text = "Enter a simple logical expression for filtering cases. The expression should be written using plain boolean algebra."
+        Me.LabelNC3.Text = ""
+        Me.RB_All.Text = "AND"
+        Me.RB_Any.Text = "OR"
+        Me.RB_All.Tag = 652
+        Me.RB_Any.Tag = 652
+        Me.RB_All.Left = LabelNC3.Right + 25
+        Me.RB_Any.Left = RB_All.Left
+        Me.LabelNC9.Text = "Select The Comparison"
+        Me.ListBox_FilterConditions.Tag = 654
         _editorTag = "Note that you can use unary negation, !, on a variable that indicates all missing values."
-        Me.cmbVarName.LabelText = "Advanced Filter Expression"
-        Me.lblUseConstants.Text = "Use Currently Defined Constants"
-        Me.pnlAdvanced.Visible = False
+        Me.Heading_AdvancedCondition.LabelText = "Advanced Filter Expression"
+        Me.LabelNC1.Text = "Use Currently Defined Constants"
+        Me.Panel_AdvancedCondition.Visible = False
 
         ' The statement is split into conditions before the dialog opens, so the list filled
         ' during layout already shows them.
@@ -60,33 +60,33 @@ Partial Public NotInheritable Class FilterEditFrmNew
         Return Result
     End Function
 
-    Private Sub HandleFormLayout(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub HandleFormLayout(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         ' While this is False, HandleConditionSelected ignores selection changes caused by filling
         ' the list, and LoadConditionList moves the tab contents into the panel. It is set back to
         ' True at the end of layout.
         _isDirty = False
 
-        btnRangeValue1.Image = DpiScaler.ResizeImage(btnRangeValue1.Image, 0.7, True)
+        Btn_RangeValFunction1.Image = DpiScaler.ResizeImage(Btn_RangeValFunction1.Image, 0.7, True)
         ' Both range buttons share one image instance.
-        btnRangeValue2.Image = btnRangeValue1.Image
+        Btn_RangeValFunction2.Image = Btn_RangeValFunction1.Image
         If ReportSettings.PlatformFlags.IsHighDpi Then
             DpiScaler.ScaleForm(Me, False)
-            splitMain.SplitterDistance = DpiScaler.ScaleByDpi(splitMain.SplitterDistance)
-            btnImage1.Image = DpiScaler.ResizeImage(btnImage1.Image, 1.0, True)
-            btnImage2.Image = DpiScaler.ResizeImage(btnImage2.Image, 1.0, True)
-            btnImage3.Image = DpiScaler.ResizeImage(btnImage3.Image, 1.0, True)
-            btnImage4.Image = DpiScaler.ResizeImage(btnImage4.Image, 1.0, True)
+            SplitContainer1.SplitterDistance = DpiScaler.ScaleByDpi(SplitContainer1.SplitterDistance)
+            Btn_function.Image = DpiScaler.ResizeImage(Btn_function.Image, 1.0, True)
+            Btn_InsertVariable.Image = DpiScaler.ResizeImage(Btn_InsertVariable.Image, 1.0, True)
+            Btn_Help.Image = DpiScaler.ResizeImage(Btn_Help.Image, 1.0, True)
+            Btn_Video.Image = DpiScaler.ResizeImage(Btn_Video.Image, 1.0, True)
             ' Keeps the range buttons square and two pixels taller than the variable box.
-            btnRangeValue1.Height = CBxVars.Height + 2
-            btnRangeValue2.Height = btnRangeValue1.Height
-            btnRangeValue1.Width = btnRangeValue1.Height
-            btnRangeValue2.Width = btnRangeValue1.Width
+            Btn_RangeValFunction1.Height = ComboBox_RangeVal1.Height + 2
+            Btn_RangeValFunction2.Height = Btn_RangeValFunction1.Height
+            Btn_RangeValFunction1.Width = Btn_RangeValFunction1.Height
+            Btn_RangeValFunction2.Width = Btn_RangeValFunction1.Width
         End If
 
         Me.LoadConditionList()
 
         RichTextHelper.DisableBorderStyles(Me, RichTextHelper.AnchorMode.Default)
-        ToolTipHelper.SetControlTips(Me.ToolTip1, Me)
+        ToolTipHelper.SetControlTips(Me.ToolTipNC1, Me)
         _isDirty = True
 
     End Sub
@@ -96,9 +96,9 @@ Partial Public NotInheritable Class FilterEditFrmNew
 
             Dim TPage As System.Windows.Forms.TabPage
             Dim TControl As Control
-            For Each TPage In tabFilters.Controls
+            For Each TPage In TabControlNC1.Controls
                 For Each TControl In TPage.Controls
-                    pnlContents.Controls.Add(TControl)
+                    Panel_ConditionEditor.Controls.Add(TControl)
                 Next
             Next
 
@@ -106,13 +106,13 @@ Partial Public NotInheritable Class FilterEditFrmNew
 
         ' Set radio buttons
         Select Case _currentFilter.ConditionCombineType
-            Case CombineType.And
-                Me.rbAnd.Checked = True
-            Case CombineType.Or
-                Me.rbOr.Checked = True
+            Case CombineType.AndType
+                Me.RB_All.Checked = True
+            Case CombineType.OrType
+                Me.RB_Any.Checked = True
         End Select
 
-        lbFilterConditions.Items.Clear()
+        ListBox_FilterConditions.Items.Clear()
 
         If _currentFilter.NumConditions >= 1 Then
             Dim OneGotIt As Boolean
@@ -120,7 +120,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
             ' one wherever the two meet.
             _selectedConditionIndex = 1 ' Default
             For VAR = 1 To _currentFilter.NumConditions
-                Dim ItemNum As Integer = lbFilterConditions.Items.Add(ConditionChecker.BuildFilterCondition(_currentFilter.Conditions(VAR), ConditionFormat.AsOneList))
+                Dim ItemNum As Integer = ListBox_FilterConditions.Items.Add(ConditionChecker.BuildFilterCondition(_currentFilter.Conditions(VAR), ConditionFormat.AsOneList))
                 ' Only the first matching condition is preselected. If none matches, condition 1
                 ' stays selected.
                 If _conditionCount > 0 And OneGotIt = False Then
@@ -137,13 +137,13 @@ Partial Public NotInheritable Class FilterEditFrmNew
             Next VAR
 
             ' Condition 3 becomes list index 2.
-            lbFilterConditions.SelectedIndex = _selectedConditionIndex - 1
+            ListBox_FilterConditions.SelectedIndex = _selectedConditionIndex - 1
             RefreshConditionControls()
         End If
         UpdateOKButton()
     End Sub
 
-    Private Sub HandleConditionSelected(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub HandleConditionSelected(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListBox_FilterConditions.SelectedIndexChanged
 
         ' _isEditing blocks re-entry while the controls are refreshed or a list item is replaced,
         ' since either can raise this event again.
@@ -151,11 +151,11 @@ Partial Public NotInheritable Class FilterEditFrmNew
 
             If _currentFilter.NumConditions >= 1 Then
 
-                If _selectedConditionIndex <> lbFilterConditions.SelectedIndex + 1 Then
+                If _selectedConditionIndex <> ListBox_FilterConditions.SelectedIndex + 1 Then
 
                     _isEditing = True
 
-                    _selectedConditionIndex = lbFilterConditions.SelectedIndex + 1
+                    _selectedConditionIndex = ListBox_FilterConditions.SelectedIndex + 1
 
                     ' With nothing selected, SelectedIndex is -1, which gives 0 here, so the first
                     ' condition is used instead.
@@ -176,16 +176,15 @@ Partial Public NotInheritable Class FilterEditFrmNew
 
     End Sub
 
-    Private Sub HandleConditionButtonClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub HandleConditionButtonClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Btn_NewListCondition.Click, Btn_NewListCondition2.Click, Btn_NewRangeCondition.Click, Btn_NewRangeCondition2.Click, Btn_NewAdvancedCondition.Click, Btn_NewAdvancedCondition2.Click
         Dim Message As String = ""
         Dim MenuText As String
 
-        ' The sender's Text is compared with control Names, so each add button's Text must equal
-        ' its Name for a condition to be added.
-        MenuText = sender.Text
+        ' The sender's Name tells which add button was clicked.
+        MenuText = sender.Name
 
         Select Case MenuText
-            Case btnAddCompare.Name, btnAddCompare2.Name
+            Case Btn_NewListCondition.Name, Btn_NewListCondition2.Name
                 Dim Index As Integer
                 ' Cancelling the variable prompt leaves the filter and the list unchanged.
                 Select Case VarSelFrm.PromptForFilteredVariable(Index, _currentFilter, Me)
@@ -194,7 +193,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
                     Case Else
                         Exit Sub
                 End Select
-            Case btnAddRange.Name, btnAddRange2.Name
+            Case Btn_NewRangeCondition.Name, Btn_NewRangeCondition2.Name
                 Dim Index As Integer
                 Select Case VarSelFrm.PromptForFilteredVariable(Index, _currentFilter, Me)
                     Case System.Windows.Forms.DialogResult.OK
@@ -202,15 +201,15 @@ Partial Public NotInheritable Class FilterEditFrmNew
                     Case Else
                         Exit Sub
                 End Select
-            Case btnAddAdvanced.Name, btnAddAdvanced2.Name
+            Case Btn_NewAdvancedCondition.Name, Btn_NewAdvancedCondition2.Name
                 ConditionChecker.AddCondition(_currentFilter, ConditionKind.None2, "")
         End Select
 
-        Dim ActiveLb As ListBoxNC = lbFilterConditions
+        Dim ActiveLb As ListBoxNC = ListBox_FilterConditions
         Dim I As Integer
         ' Clears the constant checkboxes so the new condition starts with none chosen.
-        For I = 1 To Me.chkSelectConstants.Items.Count
-            chkSelectConstants.SetItemChecked(I - 1, False)
+        For I = 1 To Me.CheckedListBox1.Items.Count
+            CheckedListBox1.SetItemChecked(I - 1, False)
         Next
 
         ' Enter the one at the end.  It's the current one.
@@ -225,12 +224,12 @@ Partial Public NotInheritable Class FilterEditFrmNew
         ' Only the first button of each pair moves the focus. The Boolean that Focus returns is
         ' not used.
         Select Case MenuText
-            Case Me.btnAddCompare.Name
-                Dim CompleteVar As Boolean = Me.chkSelectConstants.Focus
-            Case Me.btnAddRange.Name
-                Dim consts As Boolean = CBxVars.Focus
-            Case Me.btnAddAdvanced.Name
-                Dim adv As Boolean = txtAdvanced.Focus
+            Case Me.Btn_NewListCondition.Name
+                Dim CompleteVar As Boolean = Me.CheckedListBox1.Focus
+            Case Me.Btn_NewRangeCondition.Name
+                Dim consts As Boolean = ComboBox_RangeVal1.Focus
+            Case Me.Btn_NewAdvancedCondition.Name
+                Dim adv As Boolean = TextBox_AdvancedFilter.Focus
         End Select
 
 
@@ -244,9 +243,9 @@ Partial Public NotInheritable Class FilterEditFrmNew
         With _currentFilter.Conditions(_selectedConditionIndex)
             Select Case .ConditionType
                 Case ConditionKind.Compare
-                    If Me.rbListAnd.Checked = True Then
+                    If Me.RB_ListNotEq.Checked = True Then
                         .ListLogic = LogicRule.And
-                    ElseIf Me.rbListOr.Checked Then
+                    ElseIf Me.RB_ListEq.Checked Then
                         .ListLogic = LogicRule.Or
                     End If
                     .ListValues = BuildFilterString()
@@ -258,13 +257,13 @@ Partial Public NotInheritable Class FilterEditFrmNew
 
                 Case ConditionKind.Range
                     ' Stores the list position of the operator, which is -1 when none is chosen.
-                    .RangeLogic1 = cmbRangeOper1.SelectedIndex
-                    .RangeValue1 = Me.CBxVars.Text
-                    .RangeLogic2 = cmbRangeOper2.SelectedIndex
-                    .RangeValue2 = Me.cmbConstantName.Text
-                    If Me.rbRangeAnd.Checked = True Then
+                    .RangeLogic1 = ComboBox_RangeLogic1.SelectedIndex
+                    .RangeValue1 = Me.ComboBox_RangeVal1.Text
+                    .RangeLogic2 = ComboBox_RangeLogic2.SelectedIndex
+                    .RangeValue2 = Me.ComboBox_RangeVal2.Text
+                    If Me.RB_RangeAnd.Checked = True Then
                         .RangeCombineType = CombineType.And
-                    ElseIf Me.rbRangeOr.Checked Then
+                    ElseIf Me.RB_RangeOr.Checked Then
                         .RangeCombineType = CombineType.Or
                     Else
                         ' If neither radio button is checked, the range is stored as Not.
@@ -278,7 +277,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
                     End If
                     UpdateOKButton()
                 Case ConditionKind.None2
-                    .AdvancedString = Trim(txtAdvanced.Text)
+                    .AdvancedString = Trim(TextBox_AdvancedFilter.Text)
                     If .AdvancedString = "" Then
                         .ConditionComplete = False
                     Else
@@ -295,7 +294,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
             ' _isEditing is held meanwhile so the replacement is not treated as a new selection.
             If _isEditing = False Then
 
-                With lbFilterConditions
+                With ListBox_FilterConditions
                     If .Items(.SelectedIndex) <> FilterString Then
                         _isEditing = True
                         .Items(.SelectedIndex) = FilterString

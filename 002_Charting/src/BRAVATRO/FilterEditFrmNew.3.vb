@@ -14,20 +14,20 @@ Partial Public NotInheritable Class FilterEditFrmNew
         ' Panels are hidden only when the kind has changed, so refreshing the same kind keeps its
         ' panel showing.
         If conditions(index).ConditionType <> _currentCondition Then
-            ListPanel.Visible = False
-            RangePanel.Visible = False
-            AdvancedPanel.Visible = False
-            EmptyPanel.Visible = False
+            Panel_ListCondition.Visible = False
+            Panel_RangeCondition.Visible = False
+            Panel_AdvancedCondition.Visible = False
+            Panel_NoConditions.Visible = False
         End If
         Select Case conditions(index).ConditionType
             Case ImportSettings.ConditionKind.List
                 ' Names are cut to 20 characters before the header and label texts are built.
-                ListHeader.LabelText = AppHelpers.TrimStr(conditions(index).VarName, 20) & StringTable2.GetText(185109)
-                ListLabel.Text = _editorTag & AppHelpers.TrimStr(conditions(index).VarName, 20) & StringTable2.GetText(185130)
+                Heading_ListCondition.LabelText = AppHelpers.TrimStr(conditions(index).VarName, 20) & StringTable2.GetText(185109)
+                Label_ListVar.Text = _editorTag & AppHelpers.TrimStr(conditions(index).VarName, 20) & StringTable2.GetText(185130)
                 ' The label width depends on the variable name, so the radio buttons are placed
                 ' after it, 6 pixels apart at the current DPI.
-                OrRadioButton.Left = ListLabel.Right + DpiScaler.ScaleByDpi(6)
-                AndRadioButton.Left = OrRadioButton.Right + DpiScaler.ScaleByDpi(6)
+                RB_ListEq.Left = Label_ListVar.Right + DpiScaler.ScaleByDpi(6)
+                RB_ListNotEq.Left = RB_ListEq.Right + DpiScaler.ScaleByDpi(6)
                 If _comboBoxesFilled = False Then
                     FillComboBoxes()
                 End If
@@ -36,47 +36,47 @@ Partial Public NotInheritable Class FilterEditFrmNew
                 ' them.
                 PopulateValueLists(_currentFilter.Conditions(_selectedConditionIndex))
 
-                ListPanel.Visible = True
+                Panel_ListCondition.Visible = True
 
-                OrRadioButton.Checked = (conditions(index).ListLogic = ImportSettings.LogicRule.[Or])
-                AndRadioButton.Checked = (conditions(index).ListLogic = ImportSettings.LogicRule.[And])
+                RB_ListEq.Checked = (conditions(index).ListLogic = ImportSettings.LogicRule.[Or])
+                RB_ListNotEq.Checked = (conditions(index).ListLogic = ImportSettings.LogicRule.[And])
 
             Case ImportSettings.ConditionKind.Range
-                RangeHeader.LabelText = AppHelpers.TrimStr(conditions(index).VarName, 20) & StringTable2.GetText(185109)
-                RangeLabel.Text = _editorTag & AppHelpers.TrimStr(conditions(index).VarName, 20) & StringTable2.GetText(185137)
+                Heading_RangeCondition.LabelText = AppHelpers.TrimStr(conditions(index).VarName, 20) & StringTable2.GetText(185109)
+                Label_RangeVar.Text = _editorTag & AppHelpers.TrimStr(conditions(index).VarName, 20) & StringTable2.GetText(185137)
 
                 ' The selected index is the enum's integer value, so the combo items must be in
                 ' enum order.
-                RangeLogic1ComboBox.SelectedIndex = CInt(conditions(index).RangeLogic1)
-                RangeValue1ComboBox.Text = conditions(index).RangeValue1
-                RangeLogic2ComboBox.SelectedIndex = CInt(conditions(index).RangeLogic2)
-                RangeValue2ComboBox.Text = conditions(index).RangeValue2
+                ComboBox_RangeLogic1.SelectedIndex = CInt(conditions(index).RangeLogic1)
+                ComboBox_RangeVal1.Text = conditions(index).RangeValue1
+                ComboBox_RangeLogic2.SelectedIndex = CInt(conditions(index).RangeLogic2)
+                ComboBox_RangeVal2.Text = conditions(index).RangeValue2
                 Select Case conditions(index).RangeCombineType
-                    Case ImportSettings.CombineType.None
-                        ExclusiveRadioButton.Checked = True
-                        InclusiveRadioButton.Checked = False
-                    Case ImportSettings.CombineType.Inclusive
-                        ExclusiveRadioButton.Checked = False
-                        InclusiveRadioButton.Checked = True
+                    Case ImportSettings.CombineType.[And]
+                        RB_RangeAnd.Checked = True
+                        RB_RangeOr.Checked = False
+                    Case ImportSettings.CombineType.[Or]
+                        RB_RangeAnd.Checked = False
+                        RB_RangeOr.Checked = True
                     ' InExclusive shows the same way as None.
                     Case ImportSettings.CombineType.InExclusive
-                        ExclusiveRadioButton.Checked = True
-                        InclusiveRadioButton.Checked = False
+                        RB_RangeAnd.Checked = True
+                        RB_RangeOr.Checked = False
                 End Select
 
                 PopulateValueLists(_currentFilter.Conditions(_selectedConditionIndex))
-                RangePanel.Visible = True
+                Panel_RangeCondition.Visible = True
 
             Case ImportSettings.ConditionKind.None2
                 If _advancedInitialized = False Then
                     InitializeDefaults()
                 End If
 
-                AdvancedLabel.Text = _editorTag & StringTable2.GetText(185146)
-                AdvancedTextBox.Text = conditions(index).AdvancedString
+                Label_AdvancedCondition.Text = _editorTag & StringTable2.GetText(185146)
+                TextBox_AdvancedFilter.Text = conditions(index).AdvancedString
                 ' Keeps the text as it was loaded, separate from what is edited in the box.
                 _lastAdvancedText = conditions(index).AdvancedString
-                AdvancedPanel.Visible = True
+                Panel_AdvancedCondition.Visible = True
 
         End Select
 
@@ -138,10 +138,10 @@ Partial Public NotInheritable Class FilterEditFrmNew
             End If
 
             _conditionKind = varKind
-            NotInDataLabel.Visible = False
-            ValuesCheckedListBox.Items.Clear()
-            RangeValue1ComboBox.Items.Clear()
-            RangeValue2ComboBox.Items.Clear()
+            Label_ValNotInDatabase.Visible = False
+            CheckedListBox1.Items.Clear()
+            ComboBox_RangeVal1.Items.Clear()
+            ComboBox_RangeVal2.Items.Clear()
 
             Select Case varKind
                 Case ValueModule.DataKind.Ascending2, ValueModule.DataKind.Date2
@@ -206,8 +206,8 @@ Partial Public NotInheritable Class FilterEditFrmNew
                         End If
 
                         For rangeIndex = 1 To dataCount
-                            RangeValue1ComboBox.Items.Add(NormalizeValue(CStr(dataValues(rangeIndex))))
-                            RangeValue2ComboBox.Items.Add(NormalizeValue(CStr(dataValues(rangeIndex))))
+                            ComboBox_RangeVal1.Items.Add(NormalizeValue(CStr(dataValues(rangeIndex))))
+                            ComboBox_RangeVal2.Items.Add(NormalizeValue(CStr(dataValues(rangeIndex))))
                         Next
                         ' Range conditions return here, so the range pickers never get the
                         ' missing-value entry added at the end.
@@ -324,7 +324,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
                         ReDim Preserve mergedValues(mergedCount)
 
                         For addIndex = 1 To mergedCount
-                            ValuesCheckedListBox.Items.Add(mergedValues(addIndex))
+                            CheckedListBox1.Items.Add(mergedValues(addIndex))
                         Next addIndex
 
                         startIndex = 1
@@ -334,14 +334,14 @@ Partial Public NotInheritable Class FilterEditFrmNew
                                     startIndex = matchIndex
                                     ' The list box counts from 0 while mergedValues starts at 1,
                                     ' hence the minus one.
-                                    ValuesCheckedListBox.SetItemChecked(matchIndex - 1, True)
+                                    CheckedListBox1.SetItemChecked(matchIndex - 1, True)
                                     If foundInData(checkIndex) = True Then
                                         Exit For
                                     Else
-                                        NotInDataLabel.Visible = True
+                                        Label_ValNotInDatabase.Visible = True
                                         ' The suffix changes only the shown item. Later matches
                                         ' compare against mergedValues, so they are unaffected.
-                                        ValuesCheckedListBox.Items(matchIndex - 1) = ValuesCheckedListBox.Items(matchIndex - 1) & StringTable2.GetText(181313)
+                                        CheckedListBox1.Items(matchIndex - 1) = CheckedListBox1.Items(matchIndex - 1) & StringTable2.GetText(181313)
                                         Exit For
                                     End If
                                 End If
@@ -397,8 +397,8 @@ Partial Public NotInheritable Class FilterEditFrmNew
                         End If
 
                         For textRangeIndex = 1 To dataTextCount
-                            RangeValue1ComboBox.Items.Add(NormalizeValue(dataTexts(textRangeIndex)))
-                            RangeValue2ComboBox.Items.Add(NormalizeValue(dataTexts(textRangeIndex)))
+                            ComboBox_RangeVal1.Items.Add(NormalizeValue(dataTexts(textRangeIndex)))
+                            ComboBox_RangeVal2.Items.Add(NormalizeValue(dataTexts(textRangeIndex)))
                         Next textRangeIndex
 
                         Exit Sub
@@ -468,7 +468,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
                         Next textMergeIndex
                         ReDim Preserve mergedTexts(mergedTextCount)
                         For textAddIndex = 1 To mergedTextCount
-                            ValuesCheckedListBox.Items.Add(mergedTexts(textAddIndex))
+                            CheckedListBox1.Items.Add(mergedTexts(textAddIndex))
                         Next textAddIndex
 
                         startIndex = 1
@@ -476,12 +476,12 @@ Partial Public NotInheritable Class FilterEditFrmNew
                             For textMatchIndex = startIndex To mergedTextCount
                                 If selectedTexts(textCheckIndex) = mergedTexts(textMatchIndex) Then
                                     startIndex = textMatchIndex
-                                    ValuesCheckedListBox.SetItemChecked(textMatchIndex - 1, True)
+                                    CheckedListBox1.SetItemChecked(textMatchIndex - 1, True)
                                     If foundInData(textCheckIndex) = True Then
                                         Exit For
                                     Else
-                                        NotInDataLabel.Visible = True
-                                        ValuesCheckedListBox.Items(textMatchIndex - 1) = ValuesCheckedListBox.Items(textMatchIndex - 1) & StringTable2.GetText(181313)
+                                        Label_ValNotInDatabase.Visible = True
+                                        CheckedListBox1.Items(textMatchIndex - 1) = CheckedListBox1.Items(textMatchIndex - 1) & StringTable2.GetText(181313)
                                         Exit For
                                     End If
                                 End If
@@ -494,9 +494,9 @@ Partial Public NotInheritable Class FilterEditFrmNew
             ' listed values named it.
             If hasMissing = True Then
                 Dim newIndex As Integer
-                newIndex = ValuesCheckedListBox.Items.Add(_filterExpression)
+                newIndex = CheckedListBox1.Items.Add(_filterExpression)
                 If missingSelected = True Then
-                    ValuesCheckedListBox.SetItemChecked(ValuesCheckedListBox.Items.Count - 1, True)
+                    CheckedListBox1.SetItemChecked(CheckedListBox1.Items.Count - 1, True)
                 End If
             End If
 

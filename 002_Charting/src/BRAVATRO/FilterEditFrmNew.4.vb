@@ -46,7 +46,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
         strBuilder = StringTable2.GetText(180058)
         strTemp = ""
 
-        clbTemp = clbDistinctValues
+        clbTemp = CheckedListBox1
 
         ' The counter is 1-based, but the list index is 0-based, hence ilngCounter - 1.
         For ilngCounter = 1 To clbTemp.Items.Count
@@ -111,32 +111,32 @@ Partial Public NotInheritable Class FilterEditFrmNew
         Call RefreshConditionControls()
     End Function
 
-    Private Sub OnToolbarClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnToolbarClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Btn_eq.Click, Btn_ne.Click, Btn_gt.Click, Btn_gte.Click, Btn_lt.Click, Btn_lte.Click, Btn_parenth.Click, Btn_quotes.Click, Btn_AND1.Click, Btn_OR1.Click, Btn_Clear.Click, Btn_plus.Click, Btn_minus.Click, Btn_mult.Click, Btn_div.Click, Btn_pwr.Click, Btn_AND2.Click, Btn_OR2.Click, Btn_AND3.Click, Btn_OR3.Click
         ' Buttons are told apart by Name. Any button not listed below inserts its own caption
         ' through case 11.
         Dim strButtonName As String = CType(sender, Button).Name
-        If strButtonName = ccmdEqual.Name Then
-            ' The Equal button needs an item selected in mlstDistinctValues.
-            InsertSnippet(0, mlstDistinctValues.SelectedItem.ToString)
-        ElseIf strButtonName = ccmdNotEqual.Name Then
+        If strButtonName = Btn_eq.Name Then
+            ' The Equal button needs an item selected in ListBox_Variables.
+            InsertSnippet(0, ListBox_Variables.SelectedItem.ToString)
+        ElseIf strButtonName = Btn_ne.Name Then
             InsertSnippet(1)
-        ElseIf strButtonName = ccmdGreaterThan.Name Then
+        ElseIf strButtonName = Btn_gt.Name Then
             InsertSnippet(2)
-        ElseIf strButtonName = ccmdGreaterThanEqual.Name Then
+        ElseIf strButtonName = Btn_gte.Name Then
             InsertSnippet(3)
-        ElseIf strButtonName = ccmdLessThan.Name Then
+        ElseIf strButtonName = Btn_lt.Name Then
             InsertSnippet(4)
-        ElseIf strButtonName = ccmdLessThanEqual.Name Then
+        ElseIf strButtonName = Btn_lte.Name Then
             InsertSnippet(5)
-        ElseIf strButtonName = ccmdParenthesis.Name Then
+        ElseIf strButtonName = Btn_parenth.Name Then
             InsertSnippet(6)
-        ElseIf strButtonName = ccmdCloseParenthesis.Name Then
+        ElseIf strButtonName = Btn_quotes.Name Then
             InsertSnippet(7)
-        ElseIf strButtonName = ccmdAnd.Name Then
+        ElseIf strButtonName = Btn_AND1.Name Then
             InsertSnippet(8)
-        ElseIf strButtonName = ccmdOR.Name Then
+        ElseIf strButtonName = Btn_OR1.Name Then
             InsertSnippet(9)
-        ElseIf strButtonName = ccmdClear.Name Then
+        ElseIf strButtonName = Btn_Clear.Name Then
             InsertSnippet(10)
         Else
             InsertSnippet(11, CType(sender, Button).Text)
@@ -149,31 +149,31 @@ Partial Public NotInheritable Class FilterEditFrmNew
 
         ' The decimal places must be set before the unique numeric array is built, because that
         ' value is passed in as its precision.
-        numDecimalPlaces.Value = 5
+        SpinBox_NumVarCols.Value = 5
 
-        lstTemp = mlstDistinctValues
-        Call AppHelpers.CreateUniqueNumericArray(lstTemp, CInt(numDecimalPlaces.Value))
+        lstTemp = ListBox_Variables
+        Call AppHelpers.CreateUniqueNumericArray(lstTemp, CInt(SpinBox_NumVarCols.Value))
         Call sLoadListBox(CType(lstTemp, ListBoxNC))
-        mlstDistinctValues.Items.Clear()
+        ListBox_Variables.Items.Clear()
         ' The list is cleared and then reloaded below from whichever array matches the current
         ' sort order.
         Call ExportHelpers.AppendVariableLines(_defaultValues, _listValues, True, ImportSettings.VariableField.Column2)
 
-        chkAscending.Checked = ReportSettings.IsAscending
+        CB_Sorted.Checked = ReportSettings.IsAscending
 
         If ReportSettings.IsAscending Then
-            lstTemp = mlstDistinctValues
+            lstTemp = ListBox_Variables
             iCounter = 1
             Call AppHelpers.LoadSortedValues(lstTemp, _listValues, iCounter, ReportSettings.SortColumnIndex)
             Call sLoadListBox(CType(lstTemp, ListBoxNC))
         Else
-            lstTemp = mlstDistinctValues
+            lstTemp = ListBox_Variables
             iCounter = 1
             Call AppHelpers.LoadSortedValues(lstTemp, _defaultValues, iCounter, ReportSettings.SortColumnIndex)
             Call sLoadListBox(CType(lstTemp, ListBoxNC))
         End If
 
-        mlstDistinctValues.SelectedIndex = 0
+        ListBox_Variables.SelectedIndex = 0
 
 
         ' This is set last, so it is true only after loading has finished.
@@ -189,7 +189,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
         Dim lngSelStartValue As Integer
         Dim txtTarget As RichTextBox
 
-        txtTarget = rtxtEnterFilter
+        txtTarget = TextBox_AdvancedFilter
 
         ' The start is captured before the selection is shortened, because every case positions
         ' the caret relative to it.

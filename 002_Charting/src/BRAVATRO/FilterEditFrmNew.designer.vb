@@ -9,149 +9,149 @@ Partial Public NotInheritable Class FilterEditFrmNew
     Private Sub InitializeComponent()
         Me.PanelFormBack1 = New RENLEVO1.PanelFormBack()
         Me.SplitContainer1 = New System.Windows.Forms.SplitContainer()
-        Me.PanelBorderLeft = New RENLEVO1.PanelBlueBorder()
-        Me.PanelMain = New RENLEVO1.PanelNC()
-        Me.PanelTabs = New RENLEVO1.PanelNC()
-        Me.TabControlOptions = New RENLEVO1.TabControlNC()
+        Me.PanelBlueBorder1 = New RENLEVO1.PanelBlueBorder()
+        Me.Panel_FilterBack = New RENLEVO1.PanelNC()
+        Me.Panel_ConditionEditor = New RENLEVO1.PanelNC()
+        Me.TabControlNC1 = New RENLEVO1.TabControlNC()
         Me.TabPage1 = New System.Windows.Forms.TabPage()
-        Me.PanelPage1 = New RENLEVO1.PanelNC()
-        Me.LabelColumns1 = New RENLEVO1.LabelNC()
-        Me.SpinColumns1 = New RENLEVO1.SpinBoxNC()
-        Me.HeadingPage1 = New RENLEVO1.HeadingUnderline()
-        Me.LabelNote1 = New RENLEVO1.LabelNC()
-        Me.ButtonPage1C = New RENLEVO1.ButtonNC()
-        Me.ButtonPage1A = New RENLEVO1.ButtonNC()
-        Me.CheckedListValues = New System.Windows.Forms.CheckedListBox()
-        Me.ButtonPage1B = New RENLEVO1.ButtonNC()
-        Me.RadioPage1A = New RENLEVO1.RadioButtonNC()
-        Me.RadioPage1B = New RENLEVO1.RadioButtonNC()
-        Me.LabelPage1 = New RENLEVO1.LabelNC()
+        Me.Panel_ListCondition = New RENLEVO1.PanelNC()
+        Me.LabelNC6 = New RENLEVO1.LabelNC()
+        Me.SpinBox_NumListCols = New RENLEVO1.SpinBoxNC()
+        Me.Heading_ListCondition = New RENLEVO1.HeadingUnderline()
+        Me.Label_ValNotInDatabase = New RENLEVO1.LabelNC()
+        Me.Btn_ListAddValues = New RENLEVO1.ButtonNC()
+        Me.Btn_ListSelectAll = New RENLEVO1.ButtonNC()
+        Me.CheckedListBox1 = New System.Windows.Forms.CheckedListBox()
+        Me.Btn_ListClearAll = New RENLEVO1.ButtonNC()
+        Me.RB_ListEq = New RENLEVO1.RadioButtonNC()
+        Me.RB_ListNotEq = New RENLEVO1.RadioButtonNC()
+        Me.Label_ListVar = New RENLEVO1.LabelNC()
         Me.TabPage2 = New System.Windows.Forms.TabPage()
-        Me.PanelPage2 = New RENLEVO1.PanelNC()
-        Me.LabelHint2 = New RENLEVO1.LabelNC()
-        Me.RadioPage2A = New RENLEVO1.RadioButtonNC()
-        Me.RadioPage2B = New RENLEVO1.RadioButtonNC()
-        Me.ButtonTransform2B = New RENLEVO1.ButtonNC()
-        Me.ComboValue2B = New RENLEVO1.ComboBoxNC()
-        Me.ComboCondition2B = New RENLEVO1.ComboBoxNC()
-        Me.LabelPage2 = New RENLEVO1.LabelNC()
-        Me.ComboCondition2A = New RENLEVO1.ComboBoxNC()
-        Me.ButtonTransform2A = New RENLEVO1.ButtonNC()
-        Me.ComboValue2A = New RENLEVO1.ComboBoxNC()
-        Me.HeadingPage2 = New RENLEVO1.HeadingUnderline()
+        Me.Panel_RangeCondition = New RENLEVO1.PanelNC()
+        Me.LabelNC7 = New RENLEVO1.LabelNC()
+        Me.RB_RangeAnd = New RENLEVO1.RadioButtonNC()
+        Me.RB_RangeOr = New RENLEVO1.RadioButtonNC()
+        Me.Btn_RangeValFunction2 = New RENLEVO1.ButtonNC()
+        Me.ComboBox_RangeVal2 = New RENLEVO1.ComboBoxNC()
+        Me.ComboBox_RangeLogic2 = New RENLEVO1.ComboBoxNC()
+        Me.Label_RangeVar = New RENLEVO1.LabelNC()
+        Me.ComboBox_RangeLogic1 = New RENLEVO1.ComboBoxNC()
+        Me.Btn_RangeValFunction1 = New RENLEVO1.ButtonNC()
+        Me.ComboBox_RangeVal1 = New RENLEVO1.ComboBoxNC()
+        Me.Heading_RangeCondition = New RENLEVO1.HeadingUnderline()
         Me.TabPage3 = New System.Windows.Forms.TabPage()
-        Me.PanelPage3 = New RENLEVO1.PanelNC()
-        Me.PanelKeypad = New RENLEVO1.PanelCurvedNC()
-        Me.KeyButton11 = New RENLEVO1.ButtonNC()
-        Me.KeyButton1 = New RENLEVO1.ButtonNC()
-        Me.KeyButton10 = New RENLEVO1.ButtonNC()
-        Me.KeyButton6 = New RENLEVO1.ButtonNC()
-        Me.KeyButton9 = New RENLEVO1.ButtonNC()
-        Me.KeyButton20 = New RENLEVO1.ButtonNC()
-        Me.KeyButton14 = New RENLEVO1.ButtonNC()
-        Me.KeyButton2 = New RENLEVO1.ButtonNC()
-        Me.KeyButton5 = New RENLEVO1.ButtonNC()
-        Me.KeyButton19 = New RENLEVO1.ButtonNC()
-        Me.KeyButton18 = New RENLEVO1.ButtonNC()
-        Me.KeyButton12 = New RENLEVO1.ButtonNC()
-        Me.KeyButton13 = New RENLEVO1.ButtonNC()
-        Me.KeyButton3 = New RENLEVO1.ButtonNC()
-        Me.KeyButton8 = New RENLEVO1.ButtonNC()
-        Me.KeyButton7 = New RENLEVO1.ButtonNC()
-        Me.KeyButton17 = New RENLEVO1.ButtonNC()
-        Me.KeyButton15 = New RENLEVO1.ButtonNC()
-        Me.KeyButton16 = New RENLEVO1.ButtonNC()
-        Me.KeyButton4 = New RENLEVO1.ButtonNC()
-        Me.ButtonExpression2 = New RENLEVO1.ButtonNC()
-        Me.ButtonExpression1 = New RENLEVO1.ButtonNC()
-        Me.PanelFunctions = New RENLEVO1.PanelCurvedNC()
-        Me.LabelColumns3 = New RENLEVO1.LabelNC()
-        Me.SpinColumns3 = New RENLEVO1.SpinBoxNC()
-        Me.LabelFunctions = New RENLEVO1.LabelNC()
-        Me.ListFunctions = New RENLEVO1.ListBoxNC()
-        Me.CheckBoxPage3 = New RENLEVO1.CheckBoxNC()
-        Me.LabelCheck3 = New RENLEVO1.LabelNC()
-        Me.ButtonInsert = New RENLEVO1.ButtonNC()
-        Me.PanelExpressionBorder = New RENLEVO1.PanelBlueBorder()
-        Me.RichTextExpression = New System.Windows.Forms.RichTextBox()
-        Me.HeadingPage3 = New RENLEVO1.HeadingUnderline()
-        Me.LabelPage3 = New RENLEVO1.LabelNC()
+        Me.Panel_AdvancedCondition = New RENLEVO1.PanelNC()
+        Me.PanelCurvedNC1 = New RENLEVO1.PanelCurvedNC()
+        Me.Btn_gt = New RENLEVO1.ButtonNC()
+        Me.Btn_eq = New RENLEVO1.ButtonNC()
+        Me.Btn_lt = New RENLEVO1.ButtonNC()
+        Me.Btn_gte = New RENLEVO1.ButtonNC()
+        Me.Btn_pwr = New RENLEVO1.ButtonNC()
+        Me.Btn_OR3 = New RENLEVO1.ButtonNC()
+        Me.Btn_function = New RENLEVO1.ButtonNC()
+        Me.Btn_ne = New RENLEVO1.ButtonNC()
+        Me.Btn_lte = New RENLEVO1.ButtonNC()
+        Me.Btn_AND3 = New RENLEVO1.ButtonNC()
+        Me.Btn_OR2 = New RENLEVO1.ButtonNC()
+        Me.Btn_quotes = New RENLEVO1.ButtonNC()
+        Me.Btn_parenth = New RENLEVO1.ButtonNC()
+        Me.Btn_plus = New RENLEVO1.ButtonNC()
+        Me.Btn_div = New RENLEVO1.ButtonNC()
+        Me.Btn_mult = New RENLEVO1.ButtonNC()
+        Me.Btn_AND2 = New RENLEVO1.ButtonNC()
+        Me.Btn_AND1 = New RENLEVO1.ButtonNC()
+        Me.Btn_OR1 = New RENLEVO1.ButtonNC()
+        Me.Btn_minus = New RENLEVO1.ButtonNC()
+        Me.Btn_Reset = New RENLEVO1.ButtonNC()
+        Me.Btn_Clear = New RENLEVO1.ButtonNC()
+        Me.PanelCurvedNC3 = New RENLEVO1.PanelCurvedNC()
+        Me.LabelNC4 = New RENLEVO1.LabelNC()
+        Me.SpinBox_NumVarCols = New RENLEVO1.SpinBoxNC()
+        Me.LabelNC2 = New RENLEVO1.LabelNC()
+        Me.ListBox_Variables = New RENLEVO1.ListBoxNC()
+        Me.CB_Sorted = New RENLEVO1.CheckBoxNC()
+        Me.LabelNC1 = New RENLEVO1.LabelNC()
+        Me.Btn_InsertVariable = New RENLEVO1.ButtonNC()
+        Me.PanelBlueBorder2 = New RENLEVO1.PanelBlueBorder()
+        Me.TextBox_AdvancedFilter = New System.Windows.Forms.RichTextBox()
+        Me.Heading_AdvancedCondition = New RENLEVO1.HeadingUnderline()
+        Me.Label_AdvancedCondition = New RENLEVO1.LabelNC()
         Me.TabPage4 = New System.Windows.Forms.TabPage()
-        Me.PanelPage4 = New RENLEVO1.PanelNC()
-        Me.LabelPage4 = New RENLEVO1.LabelNC()
-        Me.ButtonPage4C = New RENLEVO1.ButtonNC()
-        Me.ButtonPage4A = New RENLEVO1.ButtonNC()
-        Me.ButtonPage4B = New RENLEVO1.ButtonNC()
-        Me.ButtonPage4D = New RENLEVO1.ButtonNC()
-        Me.LabelStatus1 = New RENLEVO1.LabelNC()
-        Me.LabelStatus5 = New RENLEVO1.LabelNC()
-        Me.LabelStatus3 = New RENLEVO1.LabelNC()
-        Me.LabelStatus2 = New RENLEVO1.LabelNC()
-        Me.HeadingPage4 = New RENLEVO1.HeadingUnderline()
-        Me.LabelWarning = New RENLEVO1.LabelNC()
-        Me.LabelStatus4 = New RENLEVO1.LabelNC()
-        Me.LabelFilters = New RENLEVO1.LabelNC()
-        Me.ButtonFilter3 = New RENLEVO1.ButtonNC()
-        Me.LabelTitle = New RENLEVO1.LabelNC()
-        Me.RadioFilterB = New RENLEVO1.RadioButtonNC()
-        Me.ListFilters = New RENLEVO1.ListBoxNC()
-        Me.RadioFilterA = New RENLEVO1.RadioButtonNC()
-        Me.ButtonFilter4 = New RENLEVO1.ButtonNC()
-        Me.LabelFilterMode = New RENLEVO1.LabelNC()
-        Me.ButtonFilter1 = New RENLEVO1.ButtonNC()
-        Me.ButtonFilter2 = New RENLEVO1.ButtonNC()
-        Me.PanelBorderRight = New RENLEVO1.PanelBlueBorder()
-        Me.PanelHelp = New RENLEVO1.PanelNC()
-        Me.RichTextHelp = New System.Windows.Forms.RichTextBox()
-        Me.PanelMenu = New RENLEVO1.PanelNC()
-        Me.PanelMenuButtons = New RENLEVO1.PanelNC()
-        Me.ButtonVideo = New RENLEVO1.ButtonOrange()
-        Me.ButtonHelp = New RENLEVO1.ButtonOrange()
-        Me.MenuStripMain = New System.Windows.Forms.MenuStrip()
-        Me.MenuFile = New System.Windows.Forms.ToolStripMenuItem()
-        Me.MenuFileOpen = New System.Windows.Forms.ToolStripMenuItem()
-        Me.MenuFileSave = New System.Windows.Forms.ToolStripMenuItem()
-        Me.MenuHelp = New System.Windows.Forms.ToolStripMenuItem()
-        Me.MenuHelpTopics = New System.Windows.Forms.ToolStripMenuItem()
-        Me.MenuHelpVideo = New System.Windows.Forms.ToolStripMenuItem()
-        Me.PanelBottom = New System.Windows.Forms.Panel()
-        Me.ButtonCancel = New System.Windows.Forms.Button()
-        Me.ButtonOk = New System.Windows.Forms.Button()
-        Me.ToolTip1 = New RENLEVO1.ToolTipNC()
+        Me.Panel_NoConditions = New RENLEVO1.PanelNC()
+        Me.LabelNC5 = New RENLEVO1.LabelNC()
+        Me.Btn_NewAdvancedCondition2 = New RENLEVO1.ButtonNC()
+        Me.Btn_NewListCondition2 = New RENLEVO1.ButtonNC()
+        Me.Btn_NewRangeCondition2 = New RENLEVO1.ButtonNC()
+        Me.Btn_ImportFilter = New RENLEVO1.ButtonNC()
+        Me.LabelNC8 = New RENLEVO1.LabelNC()
+        Me.LabelNC14 = New RENLEVO1.LabelNC()
+        Me.LabelNC11 = New RENLEVO1.LabelNC()
+        Me.LabelNC10 = New RENLEVO1.LabelNC()
+        Me.Heading_NoConditions = New RENLEVO1.HeadingUnderline()
+        Me.LabelNC13 = New RENLEVO1.LabelNC()
+        Me.LabelNC12 = New RENLEVO1.LabelNC()
+        Me.LabelNC9 = New RENLEVO1.LabelNC()
+        Me.Btn_NewAdvancedCondition = New RENLEVO1.ButtonNC()
+        Me.Label_FilterHeading = New RENLEVO1.LabelNC()
+        Me.RB_Any = New RENLEVO1.RadioButtonNC()
+        Me.ListBox_FilterConditions = New RENLEVO1.ListBoxNC()
+        Me.RB_All = New RENLEVO1.RadioButtonNC()
+        Me.Btn_DeleteCondition = New RENLEVO1.ButtonNC()
+        Me.LabelNC3 = New RENLEVO1.LabelNC()
+        Me.Btn_NewListCondition = New RENLEVO1.ButtonNC()
+        Me.Btn_NewRangeCondition = New RENLEVO1.ButtonNC()
+        Me.PanelBlueBorder3 = New RENLEVO1.PanelBlueBorder()
+        Me.Panel_Help = New RENLEVO1.PanelNC()
+        Me.RichTextBox_Notes = New System.Windows.Forms.RichTextBox()
+        Me.PanelNC112 = New RENLEVO1.PanelNC()
+        Me.PanelNC17 = New RENLEVO1.PanelNC()
+        Me.Btn_Video = New RENLEVO1.ButtonOrange()
+        Me.Btn_Help = New RENLEVO1.ButtonOrange()
+        Me.MenuStrip1 = New System.Windows.Forms.MenuStrip()
+        Me.Menu_File = New System.Windows.Forms.ToolStripMenuItem()
+        Me.Menu_File_Load = New System.Windows.Forms.ToolStripMenuItem()
+        Me.Menu_File_Save = New System.Windows.Forms.ToolStripMenuItem()
+        Me.Menu_Help = New System.Windows.Forms.ToolStripMenuItem()
+        Me.Menu_Help_Filter = New System.Windows.Forms.ToolStripMenuItem()
+        Me.Menu_Help_Video = New System.Windows.Forms.ToolStripMenuItem()
+        Me.NavButtonsPanel = New System.Windows.Forms.Panel()
+        Me.Btn_Cancel = New System.Windows.Forms.Button()
+        Me.Btn_OK = New System.Windows.Forms.Button()
+        Me.ToolTipNC1 = New RENLEVO1.ToolTipNC()
         Me.PanelFormBack1.SuspendLayout()
         Me.SplitContainer1.Panel1.SuspendLayout()
         Me.SplitContainer1.Panel2.SuspendLayout()
         Me.SplitContainer1.SuspendLayout()
-        Me.PanelBorderLeft.SuspendLayout()
-        Me.PanelMain.SuspendLayout()
-        Me.PanelTabs.SuspendLayout()
-        Me.TabControlOptions.SuspendLayout()
+        Me.PanelBlueBorder1.SuspendLayout()
+        Me.Panel_FilterBack.SuspendLayout()
+        Me.Panel_ConditionEditor.SuspendLayout()
+        Me.TabControlNC1.SuspendLayout()
         Me.TabPage1.SuspendLayout()
-        Me.PanelPage1.SuspendLayout()
-        CType(Me.SpinColumns1, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.Panel_ListCondition.SuspendLayout()
+        CType(Me.SpinBox_NumListCols, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.TabPage2.SuspendLayout()
-        Me.PanelPage2.SuspendLayout()
+        Me.Panel_RangeCondition.SuspendLayout()
         Me.TabPage3.SuspendLayout()
-        Me.PanelPage3.SuspendLayout()
-        Me.PanelKeypad.SuspendLayout()
-        Me.PanelFunctions.SuspendLayout()
-        CType(Me.SpinColumns3, System.ComponentModel.ISupportInitialize).BeginInit()
-        Me.PanelExpressionBorder.SuspendLayout()
+        Me.Panel_AdvancedCondition.SuspendLayout()
+        Me.PanelCurvedNC1.SuspendLayout()
+        Me.PanelCurvedNC3.SuspendLayout()
+        CType(Me.SpinBox_NumVarCols, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.PanelBlueBorder2.SuspendLayout()
         Me.TabPage4.SuspendLayout()
-        Me.PanelPage4.SuspendLayout()
-        Me.PanelBorderRight.SuspendLayout()
-        Me.PanelHelp.SuspendLayout()
-        Me.PanelMenu.SuspendLayout()
-        Me.PanelMenuButtons.SuspendLayout()
-        Me.MenuStripMain.SuspendLayout()
-        Me.PanelBottom.SuspendLayout()
+        Me.Panel_NoConditions.SuspendLayout()
+        Me.PanelBlueBorder3.SuspendLayout()
+        Me.Panel_Help.SuspendLayout()
+        Me.PanelNC112.SuspendLayout()
+        Me.PanelNC17.SuspendLayout()
+        Me.MenuStrip1.SuspendLayout()
+        Me.NavButtonsPanel.SuspendLayout()
         Me.SuspendLayout()
         '
         'PanelFormBack1
         '
         Me.PanelFormBack1.Controls.Add(Me.SplitContainer1)
-        Me.PanelFormBack1.Controls.Add(Me.PanelMenu)
-        Me.PanelFormBack1.Controls.Add(Me.PanelBottom)
+        Me.PanelFormBack1.Controls.Add(Me.PanelNC112)
+        Me.PanelFormBack1.Controls.Add(Me.NavButtonsPanel)
         Me.PanelFormBack1.Location = New System.Drawing.Point(0, 0)
         Me.PanelFormBack1.Name = Charting.StringTable2.GetText(182)
         Me.PanelFormBack1.Padding = New System.Windows.Forms.Padding(5, 0, 5, 0)
@@ -169,74 +169,74 @@ Partial Public NotInheritable Class FilterEditFrmNew
         'SplitContainer1.Panel1
         '
         Me.SplitContainer1.Panel1.AutoScroll = True
-        Me.SplitContainer1.Panel1.Controls.Add(Me.PanelBorderLeft)
+        Me.SplitContainer1.Panel1.Controls.Add(Me.PanelBlueBorder1)
         Me.SplitContainer1.Panel1MinSize = 0
         '
         'SplitContainer1.Panel2
         '
-        Me.SplitContainer1.Panel2.Controls.Add(Me.PanelBorderRight)
+        Me.SplitContainer1.Panel2.Controls.Add(Me.PanelBlueBorder3)
         Me.SplitContainer1.Panel2MinSize = 0
         Me.SplitContainer1.Size = New System.Drawing.Size(1011, 668)
         Me.SplitContainer1.SplitterDistance = 735
         Me.SplitContainer1.SplitterWidth = 5
         Me.SplitContainer1.TabIndex = 505
         '
-        'PanelBorderLeft
+        'PanelBlueBorder1
         '
-        Me.PanelBorderLeft.Controls.Add(Me.PanelMain)
-        Me.PanelBorderLeft.Location = New System.Drawing.Point(0, 0)
-        Me.PanelBorderLeft.Name = Charting.StringTable2.GetText(211)
-        Me.PanelBorderLeft.Padding = New System.Windows.Forms.Padding(1)
-        Me.PanelBorderLeft.Size = New System.Drawing.Size(735, 668)
-        Me.PanelBorderLeft.TabIndex = 2
+        Me.PanelBlueBorder1.Controls.Add(Me.Panel_FilterBack)
+        Me.PanelBlueBorder1.Location = New System.Drawing.Point(0, 0)
+        Me.PanelBlueBorder1.Name = Charting.StringTable2.GetText(211)
+        Me.PanelBlueBorder1.Padding = New System.Windows.Forms.Padding(1)
+        Me.PanelBlueBorder1.Size = New System.Drawing.Size(735, 668)
+        Me.PanelBlueBorder1.TabIndex = 2
         '
-        'PanelMain
+        'Panel_FilterBack
         '
-        Me.PanelMain.BackColor = System.Drawing.Color.White
-        Me.PanelMain.Controls.Add(Me.PanelTabs)
-        Me.PanelMain.Controls.Add(Me.LabelFilters)
-        Me.PanelMain.Controls.Add(Me.ButtonFilter3)
-        Me.PanelMain.Controls.Add(Me.LabelTitle)
-        Me.PanelMain.Controls.Add(Me.RadioFilterB)
-        Me.PanelMain.Controls.Add(Me.ListFilters)
-        Me.PanelMain.Controls.Add(Me.RadioFilterA)
-        Me.PanelMain.Controls.Add(Me.ButtonFilter4)
-        Me.PanelMain.Controls.Add(Me.LabelFilterMode)
-        Me.PanelMain.Controls.Add(Me.ButtonFilter1)
-        Me.PanelMain.Controls.Add(Me.ButtonFilter2)
-        Me.PanelMain.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.PanelMain.Location = New System.Drawing.Point(1, 1)
-        Me.PanelMain.Margin = New System.Windows.Forms.Padding(0)
-        Me.PanelMain.Name = Charting.StringTable2.GetText(178246)
-        Me.PanelMain.Size = New System.Drawing.Size(733, 666)
-        Me.PanelMain.TabIndex = 53
+        Me.Panel_FilterBack.BackColor = System.Drawing.Color.White
+        Me.Panel_FilterBack.Controls.Add(Me.Panel_ConditionEditor)
+        Me.Panel_FilterBack.Controls.Add(Me.LabelNC9)
+        Me.Panel_FilterBack.Controls.Add(Me.Btn_NewAdvancedCondition)
+        Me.Panel_FilterBack.Controls.Add(Me.Label_FilterHeading)
+        Me.Panel_FilterBack.Controls.Add(Me.RB_Any)
+        Me.Panel_FilterBack.Controls.Add(Me.ListBox_FilterConditions)
+        Me.Panel_FilterBack.Controls.Add(Me.RB_All)
+        Me.Panel_FilterBack.Controls.Add(Me.Btn_DeleteCondition)
+        Me.Panel_FilterBack.Controls.Add(Me.LabelNC3)
+        Me.Panel_FilterBack.Controls.Add(Me.Btn_NewListCondition)
+        Me.Panel_FilterBack.Controls.Add(Me.Btn_NewRangeCondition)
+        Me.Panel_FilterBack.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.Panel_FilterBack.Location = New System.Drawing.Point(1, 1)
+        Me.Panel_FilterBack.Margin = New System.Windows.Forms.Padding(0)
+        Me.Panel_FilterBack.Name = Charting.StringTable2.GetText(178246)
+        Me.Panel_FilterBack.Size = New System.Drawing.Size(733, 666)
+        Me.Panel_FilterBack.TabIndex = 53
         '
-        'PanelTabs
+        'Panel_ConditionEditor
         '
-        Me.PanelTabs.AutoSize = True
-        Me.PanelTabs.Controls.Add(Me.TabControlOptions)
-        Me.PanelTabs.Location = New System.Drawing.Point(10, 308)
-        Me.PanelTabs.Name = Charting.StringTable2.GetText(178279)
-        Me.PanelTabs.Size = New System.Drawing.Size(714, 381)
-        Me.PanelTabs.TabIndex = 172
+        Me.Panel_ConditionEditor.AutoSize = True
+        Me.Panel_ConditionEditor.Controls.Add(Me.TabControlNC1)
+        Me.Panel_ConditionEditor.Location = New System.Drawing.Point(10, 308)
+        Me.Panel_ConditionEditor.Name = Charting.StringTable2.GetText(178279)
+        Me.Panel_ConditionEditor.Size = New System.Drawing.Size(714, 381)
+        Me.Panel_ConditionEditor.TabIndex = 172
         '
-        'TabControlOptions
+        'TabControlNC1
         '
-        Me.TabControlOptions.Controls.Add(Me.TabPage1)
-        Me.TabControlOptions.Controls.Add(Me.TabPage2)
-        Me.TabControlOptions.Controls.Add(Me.TabPage3)
-        Me.TabControlOptions.Controls.Add(Me.TabPage4)
-        Me.TabControlOptions.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TabControlOptions.Location = New System.Drawing.Point(0, 0)
-        Me.TabControlOptions.Name = Charting.StringTable2.GetText(24225)
-        Me.TabControlOptions.SelectedIndex = 0
-        Me.TabControlOptions.Size = New System.Drawing.Size(714, 381)
-        Me.TabControlOptions.TabIndex = 171
-        Me.TabControlOptions.Visible = False
+        Me.TabControlNC1.Controls.Add(Me.TabPage1)
+        Me.TabControlNC1.Controls.Add(Me.TabPage2)
+        Me.TabControlNC1.Controls.Add(Me.TabPage3)
+        Me.TabControlNC1.Controls.Add(Me.TabPage4)
+        Me.TabControlNC1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TabControlNC1.Location = New System.Drawing.Point(0, 0)
+        Me.TabControlNC1.Name = Charting.StringTable2.GetText(24225)
+        Me.TabControlNC1.SelectedIndex = 0
+        Me.TabControlNC1.Size = New System.Drawing.Size(714, 381)
+        Me.TabControlNC1.TabIndex = 171
+        Me.TabControlNC1.Visible = False
         '
         'TabPage1
         '
-        Me.TabPage1.Controls.Add(Me.PanelPage1)
+        Me.TabPage1.Controls.Add(Me.Panel_ListCondition)
         Me.TabPage1.Location = New System.Drawing.Point(4, 25)
         Me.TabPage1.Name = Charting.StringTable2.GetText(36579)
         Me.TabPage1.Size = New System.Drawing.Size(706, 352)
@@ -244,143 +244,143 @@ Partial Public NotInheritable Class FilterEditFrmNew
         Me.TabPage1.Text = Charting.StringTable2.GetText(132502)
         Me.TabPage1.UseVisualStyleBackColor = True
         '
-        'PanelPage1
+        'Panel_ListCondition
         '
-        Me.PanelPage1.Controls.Add(Me.LabelColumns1)
-        Me.PanelPage1.Controls.Add(Me.SpinColumns1)
-        Me.PanelPage1.Controls.Add(Me.HeadingPage1)
-        Me.PanelPage1.Controls.Add(Me.LabelNote1)
-        Me.PanelPage1.Controls.Add(Me.ButtonPage1C)
-        Me.PanelPage1.Controls.Add(Me.ButtonPage1A)
-        Me.PanelPage1.Controls.Add(Me.CheckedListValues)
-        Me.PanelPage1.Controls.Add(Me.ButtonPage1B)
-        Me.PanelPage1.Controls.Add(Me.RadioPage1A)
-        Me.PanelPage1.Controls.Add(Me.RadioPage1B)
-        Me.PanelPage1.Controls.Add(Me.LabelPage1)
-        Me.PanelPage1.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.PanelPage1.Location = New System.Drawing.Point(0, 0)
-        Me.PanelPage1.Name = Charting.StringTable2.GetText(178322)
-        Me.PanelPage1.Size = New System.Drawing.Size(706, 352)
-        Me.PanelPage1.TabIndex = 20
+        Me.Panel_ListCondition.Controls.Add(Me.LabelNC6)
+        Me.Panel_ListCondition.Controls.Add(Me.SpinBox_NumListCols)
+        Me.Panel_ListCondition.Controls.Add(Me.Heading_ListCondition)
+        Me.Panel_ListCondition.Controls.Add(Me.Label_ValNotInDatabase)
+        Me.Panel_ListCondition.Controls.Add(Me.Btn_ListAddValues)
+        Me.Panel_ListCondition.Controls.Add(Me.Btn_ListSelectAll)
+        Me.Panel_ListCondition.Controls.Add(Me.CheckedListBox1)
+        Me.Panel_ListCondition.Controls.Add(Me.Btn_ListClearAll)
+        Me.Panel_ListCondition.Controls.Add(Me.RB_ListEq)
+        Me.Panel_ListCondition.Controls.Add(Me.RB_ListNotEq)
+        Me.Panel_ListCondition.Controls.Add(Me.Label_ListVar)
+        Me.Panel_ListCondition.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.Panel_ListCondition.Location = New System.Drawing.Point(0, 0)
+        Me.Panel_ListCondition.Name = Charting.StringTable2.GetText(178322)
+        Me.Panel_ListCondition.Size = New System.Drawing.Size(706, 352)
+        Me.Panel_ListCondition.TabIndex = 20
         '
-        'LabelColumns1
+        'LabelNC6
         '
-        Me.LabelColumns1.AutoSize = True
-        Me.LabelColumns1.Location = New System.Drawing.Point(2, 312)
-        Me.LabelColumns1.Name = Charting.StringTable2.GetText(2587)
-        Me.LabelColumns1.Size = New System.Drawing.Size(120, 16)
-        Me.LabelColumns1.TabIndex = 178
-        Me.LabelColumns1.Text = Charting.StringTable2.GetText(178361)
+        Me.LabelNC6.AutoSize = True
+        Me.LabelNC6.Location = New System.Drawing.Point(2, 312)
+        Me.LabelNC6.Name = Charting.StringTable2.GetText(2587)
+        Me.LabelNC6.Size = New System.Drawing.Size(120, 16)
+        Me.LabelNC6.TabIndex = 178
+        Me.LabelNC6.Text = Charting.StringTable2.GetText(178361)
         '
-        'SpinColumns1
+        'SpinBox_NumListCols
         '
-        Me.SpinColumns1.Location = New System.Drawing.Point(128, 310)
-        Me.SpinColumns1.Maximum = New Decimal(New Integer() {10, 0, 0, 0})
-        Me.SpinColumns1.Minimum = New Decimal(New Integer() {1, 0, 0, 0})
-        Me.SpinColumns1.Name = Charting.StringTable2.GetText(178398)
-        Me.SpinColumns1.Size = New System.Drawing.Size(46, 24)
-        Me.SpinColumns1.TabIndex = 27
-        Me.SpinColumns1.Tag = Charting.StringTable2.GetText(178437)
-        Me.SpinColumns1.Value = New Decimal(New Integer() {5, 0, 0, 0})
+        Me.SpinBox_NumListCols.Location = New System.Drawing.Point(128, 310)
+        Me.SpinBox_NumListCols.Maximum = New Decimal(New Integer() {10, 0, 0, 0})
+        Me.SpinBox_NumListCols.Minimum = New Decimal(New Integer() {1, 0, 0, 0})
+        Me.SpinBox_NumListCols.Name = Charting.StringTable2.GetText(178398)
+        Me.SpinBox_NumListCols.Size = New System.Drawing.Size(46, 24)
+        Me.SpinBox_NumListCols.TabIndex = 27
+        Me.SpinBox_NumListCols.Tag = Charting.StringTable2.GetText(178437)
+        Me.SpinBox_NumListCols.Value = New Decimal(New Integer() {5, 0, 0, 0})
         '
-        'HeadingPage1
+        'Heading_ListCondition
         '
-        Me.HeadingPage1.Dock = System.Windows.Forms.DockStyle.Top
-        Me.HeadingPage1.LabelText = Charting.StringTable2.GetText(178444)
-        Me.HeadingPage1.Location = New System.Drawing.Point(0, 0)
-        Me.HeadingPage1.Name = Charting.StringTable2.GetText(178473)
-        Me.HeadingPage1.Size = New System.Drawing.Size(706, 21)
-        Me.HeadingPage1.TabIndex = 166
+        Me.Heading_ListCondition.Dock = System.Windows.Forms.DockStyle.Top
+        Me.Heading_ListCondition.LabelText = Charting.StringTable2.GetText(178444)
+        Me.Heading_ListCondition.Location = New System.Drawing.Point(0, 0)
+        Me.Heading_ListCondition.Name = Charting.StringTable2.GetText(178473)
+        Me.Heading_ListCondition.Size = New System.Drawing.Size(706, 21)
+        Me.Heading_ListCondition.TabIndex = 166
         '
-        'LabelNote1
+        'Label_ValNotInDatabase
         '
-        Me.LabelNote1.AutoSize = True
-        Me.LabelNote1.Location = New System.Drawing.Point(425, 310)
-        Me.LabelNote1.Margin = New System.Windows.Forms.Padding(0)
-        Me.LabelNote1.Name = Charting.StringTable2.GetText(178516)
-        Me.LabelNote1.Size = New System.Drawing.Size(182, 16)
-        Me.LabelNote1.TabIndex = 165
-        Me.LabelNote1.Text = Charting.StringTable2.GetText(178561)
+        Me.Label_ValNotInDatabase.AutoSize = True
+        Me.Label_ValNotInDatabase.Location = New System.Drawing.Point(425, 310)
+        Me.Label_ValNotInDatabase.Margin = New System.Windows.Forms.Padding(0)
+        Me.Label_ValNotInDatabase.Name = Charting.StringTable2.GetText(178516)
+        Me.Label_ValNotInDatabase.Size = New System.Drawing.Size(182, 16)
+        Me.Label_ValNotInDatabase.TabIndex = 165
+        Me.Label_ValNotInDatabase.Text = Charting.StringTable2.GetText(178561)
         '
-        'ButtonPage1C
+        'Btn_ListAddValues
         '
-        Me.ButtonPage1C.Location = New System.Drawing.Point(618, 154)
-        Me.ButtonPage1C.Name = Charting.StringTable2.GetText(178628)
-        Me.ButtonPage1C.Size = New System.Drawing.Size(87, 35)
-        Me.ButtonPage1C.TabIndex = 26
-        Me.ButtonPage1C.Tag = Charting.StringTable2.GetText(178663)
-        Me.ButtonPage1C.Text = Charting.StringTable2.GetText(178670)
-        Me.ButtonPage1C.UseVisualStyleBackColor = True
+        Me.Btn_ListAddValues.Location = New System.Drawing.Point(618, 154)
+        Me.Btn_ListAddValues.Name = Charting.StringTable2.GetText(178628)
+        Me.Btn_ListAddValues.Size = New System.Drawing.Size(87, 35)
+        Me.Btn_ListAddValues.TabIndex = 26
+        Me.Btn_ListAddValues.Tag = Charting.StringTable2.GetText(178663)
+        Me.Btn_ListAddValues.Text = Charting.StringTable2.GetText(178670)
+        Me.Btn_ListAddValues.UseVisualStyleBackColor = True
         '
-        'ButtonPage1A
+        'Btn_ListSelectAll
         '
-        Me.ButtonPage1A.Location = New System.Drawing.Point(618, 50)
-        Me.ButtonPage1A.Name = Charting.StringTable2.GetText(178693)
-        Me.ButtonPage1A.Size = New System.Drawing.Size(87, 35)
-        Me.ButtonPage1A.TabIndex = 24
-        Me.ButtonPage1A.Tag = Charting.StringTable2.GetText(178728)
-        Me.ButtonPage1A.Text = Charting.StringTable2.GetText(178735)
-        Me.ButtonPage1A.UseVisualStyleBackColor = True
+        Me.Btn_ListSelectAll.Location = New System.Drawing.Point(618, 50)
+        Me.Btn_ListSelectAll.Name = Charting.StringTable2.GetText(178693)
+        Me.Btn_ListSelectAll.Size = New System.Drawing.Size(87, 35)
+        Me.Btn_ListSelectAll.TabIndex = 24
+        Me.Btn_ListSelectAll.Tag = Charting.StringTable2.GetText(178728)
+        Me.Btn_ListSelectAll.Text = Charting.StringTable2.GetText(178735)
+        Me.Btn_ListSelectAll.UseVisualStyleBackColor = True
         '
-        'CheckedListValues
+        'CheckedListBox1
         '
-        Me.CheckedListValues.BackColor = System.Drawing.Color.White
-        Me.CheckedListValues.CheckOnClick = True
-        Me.CheckedListValues.Font = New System.Drawing.Font(Charting.StringTable2.GetText(261), 7.6!)
-        Me.CheckedListValues.FormattingEnabled = True
-        Me.CheckedListValues.Location = New System.Drawing.Point(5, 51)
-        Me.CheckedListValues.MultiColumn = True
-        Me.CheckedListValues.Name = Charting.StringTable2.GetText(178758)
-        Me.CheckedListValues.Size = New System.Drawing.Size(607, 256)
-        Me.CheckedListValues.TabIndex = 23
-        Me.CheckedListValues.Tag = Charting.StringTable2.GetText(178789)
+        Me.CheckedListBox1.BackColor = System.Drawing.Color.White
+        Me.CheckedListBox1.CheckOnClick = True
+        Me.CheckedListBox1.Font = New System.Drawing.Font(Charting.StringTable2.GetText(261), 7.6!)
+        Me.CheckedListBox1.FormattingEnabled = True
+        Me.CheckedListBox1.Location = New System.Drawing.Point(5, 51)
+        Me.CheckedListBox1.MultiColumn = True
+        Me.CheckedListBox1.Name = Charting.StringTable2.GetText(178758)
+        Me.CheckedListBox1.Size = New System.Drawing.Size(607, 256)
+        Me.CheckedListBox1.TabIndex = 23
+        Me.CheckedListBox1.Tag = Charting.StringTable2.GetText(178789)
         '
-        'ButtonPage1B
+        'Btn_ListClearAll
         '
-        Me.ButtonPage1B.Location = New System.Drawing.Point(618, 91)
-        Me.ButtonPage1B.Name = Charting.StringTable2.GetText(178796)
-        Me.ButtonPage1B.Size = New System.Drawing.Size(87, 35)
-        Me.ButtonPage1B.TabIndex = 25
-        Me.ButtonPage1B.Tag = Charting.StringTable2.GetText(178829)
-        Me.ButtonPage1B.Text = Charting.StringTable2.GetText(178836)
-        Me.ButtonPage1B.UseVisualStyleBackColor = True
+        Me.Btn_ListClearAll.Location = New System.Drawing.Point(618, 91)
+        Me.Btn_ListClearAll.Name = Charting.StringTable2.GetText(178796)
+        Me.Btn_ListClearAll.Size = New System.Drawing.Size(87, 35)
+        Me.Btn_ListClearAll.TabIndex = 25
+        Me.Btn_ListClearAll.Tag = Charting.StringTable2.GetText(178829)
+        Me.Btn_ListClearAll.Text = Charting.StringTable2.GetText(178836)
+        Me.Btn_ListClearAll.UseVisualStyleBackColor = True
         '
-        'RadioPage1A
+        'RB_ListEq
         '
-        Me.RadioPage1A.AutoSize = True
-        Me.RadioPage1A.Checked = True
-        Me.RadioPage1A.Location = New System.Drawing.Point(204, 29)
-        Me.RadioPage1A.Name = Charting.StringTable2.GetText(178857)
-        Me.RadioPage1A.Size = New System.Drawing.Size(79, 20)
-        Me.RadioPage1A.TabIndex = 21
-        Me.RadioPage1A.TabStop = True
-        Me.RadioPage1A.Tag = Charting.StringTable2.GetText(178876)
-        Me.RadioPage1A.Text = Charting.StringTable2.GetText(178883)
-        Me.RadioPage1A.UseVisualStyleBackColor = True
+        Me.RB_ListEq.AutoSize = True
+        Me.RB_ListEq.Checked = True
+        Me.RB_ListEq.Location = New System.Drawing.Point(204, 29)
+        Me.RB_ListEq.Name = Charting.StringTable2.GetText(178857)
+        Me.RB_ListEq.Size = New System.Drawing.Size(79, 20)
+        Me.RB_ListEq.TabIndex = 21
+        Me.RB_ListEq.TabStop = True
+        Me.RB_ListEq.Tag = Charting.StringTable2.GetText(178876)
+        Me.RB_ListEq.Text = Charting.StringTable2.GetText(178883)
+        Me.RB_ListEq.UseVisualStyleBackColor = True
         '
-        'RadioPage1B
+        'RB_ListNotEq
         '
-        Me.RadioPage1B.AutoSize = True
-        Me.RadioPage1B.Location = New System.Drawing.Point(289, 29)
-        Me.RadioPage1B.Name = Charting.StringTable2.GetText(178900)
-        Me.RadioPage1B.Size = New System.Drawing.Size(107, 20)
-        Me.RadioPage1B.TabIndex = 22
-        Me.RadioPage1B.Tag = Charting.StringTable2.GetText(178876)
-        Me.RadioPage1B.Text = Charting.StringTable2.GetText(178925)
-        Me.RadioPage1B.UseVisualStyleBackColor = True
+        Me.RB_ListNotEq.AutoSize = True
+        Me.RB_ListNotEq.Location = New System.Drawing.Point(289, 29)
+        Me.RB_ListNotEq.Name = Charting.StringTable2.GetText(178900)
+        Me.RB_ListNotEq.Size = New System.Drawing.Size(107, 20)
+        Me.RB_ListNotEq.TabIndex = 22
+        Me.RB_ListNotEq.Tag = Charting.StringTable2.GetText(178876)
+        Me.RB_ListNotEq.Text = Charting.StringTable2.GetText(178925)
+        Me.RB_ListNotEq.UseVisualStyleBackColor = True
         '
-        'LabelPage1
+        'Label_ListVar
         '
-        Me.LabelPage1.AutoSize = True
-        Me.LabelPage1.Location = New System.Drawing.Point(2, 31)
-        Me.LabelPage1.Name = Charting.StringTable2.GetText(178952)
-        Me.LabelPage1.Size = New System.Drawing.Size(196, 16)
-        Me.LabelPage1.TabIndex = 177
-        Me.LabelPage1.Text = Charting.StringTable2.GetText(178979)
+        Me.Label_ListVar.AutoSize = True
+        Me.Label_ListVar.Location = New System.Drawing.Point(2, 31)
+        Me.Label_ListVar.Name = Charting.StringTable2.GetText(178952)
+        Me.Label_ListVar.Size = New System.Drawing.Size(196, 16)
+        Me.Label_ListVar.TabIndex = 177
+        Me.Label_ListVar.Text = Charting.StringTable2.GetText(178979)
         '
         'TabPage2
         '
-        Me.TabPage2.Controls.Add(Me.PanelPage2)
+        Me.TabPage2.Controls.Add(Me.Panel_RangeCondition)
         Me.TabPage2.Location = New System.Drawing.Point(4, 25)
         Me.TabPage2.Name = Charting.StringTable2.GetText(37777)
         Me.TabPage2.Size = New System.Drawing.Size(706, 352)
@@ -388,144 +388,144 @@ Partial Public NotInheritable Class FilterEditFrmNew
         Me.TabPage2.Text = Charting.StringTable2.GetText(179036)
         Me.TabPage2.UseVisualStyleBackColor = True
         '
-        'PanelPage2
+        'Panel_RangeCondition
         '
-        Me.PanelPage2.Controls.Add(Me.LabelHint2)
-        Me.PanelPage2.Controls.Add(Me.RadioPage2A)
-        Me.PanelPage2.Controls.Add(Me.RadioPage2B)
-        Me.PanelPage2.Controls.Add(Me.ButtonTransform2B)
-        Me.PanelPage2.Controls.Add(Me.ComboValue2B)
-        Me.PanelPage2.Controls.Add(Me.ComboCondition2B)
-        Me.PanelPage2.Controls.Add(Me.LabelPage2)
-        Me.PanelPage2.Controls.Add(Me.ComboCondition2A)
-        Me.PanelPage2.Controls.Add(Me.ButtonTransform2A)
-        Me.PanelPage2.Controls.Add(Me.ComboValue2A)
-        Me.PanelPage2.Controls.Add(Me.HeadingPage2)
-        Me.PanelPage2.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.PanelPage2.Location = New System.Drawing.Point(0, 0)
-        Me.PanelPage2.Name = Charting.StringTable2.GetText(179047)
-        Me.PanelPage2.Size = New System.Drawing.Size(706, 352)
-        Me.PanelPage2.TabIndex = 30
+        Me.Panel_RangeCondition.Controls.Add(Me.LabelNC7)
+        Me.Panel_RangeCondition.Controls.Add(Me.RB_RangeAnd)
+        Me.Panel_RangeCondition.Controls.Add(Me.RB_RangeOr)
+        Me.Panel_RangeCondition.Controls.Add(Me.Btn_RangeValFunction2)
+        Me.Panel_RangeCondition.Controls.Add(Me.ComboBox_RangeVal2)
+        Me.Panel_RangeCondition.Controls.Add(Me.ComboBox_RangeLogic2)
+        Me.Panel_RangeCondition.Controls.Add(Me.Label_RangeVar)
+        Me.Panel_RangeCondition.Controls.Add(Me.ComboBox_RangeLogic1)
+        Me.Panel_RangeCondition.Controls.Add(Me.Btn_RangeValFunction1)
+        Me.Panel_RangeCondition.Controls.Add(Me.ComboBox_RangeVal1)
+        Me.Panel_RangeCondition.Controls.Add(Me.Heading_RangeCondition)
+        Me.Panel_RangeCondition.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.Panel_RangeCondition.Location = New System.Drawing.Point(0, 0)
+        Me.Panel_RangeCondition.Name = Charting.StringTable2.GetText(179047)
+        Me.Panel_RangeCondition.Size = New System.Drawing.Size(706, 352)
+        Me.Panel_RangeCondition.TabIndex = 30
         '
-        'LabelHint2
+        'LabelNC7
         '
-        Me.LabelHint2.AutoSize = True
-        Me.LabelHint2.ForeColor = System.Drawing.Color.DimGray
-        Me.LabelHint2.Location = New System.Drawing.Point(466, 110)
-        Me.LabelHint2.Name = Charting.StringTable2.GetText(2567)
-        Me.LabelHint2.Size = New System.Drawing.Size(63, 16)
-        Me.LabelHint2.TabIndex = 179
-        Me.LabelHint2.Text = Charting.StringTable2.GetText(179088)
+        Me.LabelNC7.AutoSize = True
+        Me.LabelNC7.ForeColor = System.Drawing.Color.DimGray
+        Me.LabelNC7.Location = New System.Drawing.Point(466, 110)
+        Me.LabelNC7.Name = Charting.StringTable2.GetText(2567)
+        Me.LabelNC7.Size = New System.Drawing.Size(63, 16)
+        Me.LabelNC7.TabIndex = 179
+        Me.LabelNC7.Text = Charting.StringTable2.GetText(179088)
         '
-        'RadioPage2A
+        'RB_RangeAnd
         '
-        Me.RadioPage2A.AutoSize = True
-        Me.RadioPage2A.Checked = True
-        Me.RadioPage2A.Location = New System.Drawing.Point(61, 81)
-        Me.RadioPage2A.Name = Charting.StringTable2.GetText(179109)
-        Me.RadioPage2A.Size = New System.Drawing.Size(51, 20)
-        Me.RadioPage2A.TabIndex = 34
-        Me.RadioPage2A.TabStop = True
-        Me.RadioPage2A.Tag = Charting.StringTable2.GetText(179132)
-        Me.RadioPage2A.Text = Charting.StringTable2.GetText(179139)
-        Me.RadioPage2A.UseVisualStyleBackColor = True
+        Me.RB_RangeAnd.AutoSize = True
+        Me.RB_RangeAnd.Checked = True
+        Me.RB_RangeAnd.Location = New System.Drawing.Point(61, 81)
+        Me.RB_RangeAnd.Name = Charting.StringTable2.GetText(179109)
+        Me.RB_RangeAnd.Size = New System.Drawing.Size(51, 20)
+        Me.RB_RangeAnd.TabIndex = 34
+        Me.RB_RangeAnd.TabStop = True
+        Me.RB_RangeAnd.Tag = Charting.StringTable2.GetText(179132)
+        Me.RB_RangeAnd.Text = Charting.StringTable2.GetText(179139)
+        Me.RB_RangeAnd.UseVisualStyleBackColor = True
         '
-        'RadioPage2B
+        'RB_RangeOr
         '
-        Me.RadioPage2B.AutoSize = True
-        Me.RadioPage2B.Location = New System.Drawing.Point(118, 81)
-        Me.RadioPage2B.Name = Charting.StringTable2.GetText(179146)
-        Me.RadioPage2B.Size = New System.Drawing.Size(43, 20)
-        Me.RadioPage2B.TabIndex = 35
-        Me.RadioPage2B.Tag = Charting.StringTable2.GetText(179132)
-        Me.RadioPage2B.Text = Charting.StringTable2.GetText(179167)
-        Me.RadioPage2B.UseVisualStyleBackColor = True
+        Me.RB_RangeOr.AutoSize = True
+        Me.RB_RangeOr.Location = New System.Drawing.Point(118, 81)
+        Me.RB_RangeOr.Name = Charting.StringTable2.GetText(179146)
+        Me.RB_RangeOr.Size = New System.Drawing.Size(43, 20)
+        Me.RB_RangeOr.TabIndex = 35
+        Me.RB_RangeOr.Tag = Charting.StringTable2.GetText(179132)
+        Me.RB_RangeOr.Text = Charting.StringTable2.GetText(179167)
+        Me.RB_RangeOr.UseVisualStyleBackColor = True
         '
-        'ButtonTransform2B
+        'Btn_RangeValFunction2
         '
-        Me.ButtonTransform2B.Image = Charting.ImageResources.Data_Transformation
-        Me.ButtonTransform2B.Location = New System.Drawing.Point(434, 106)
-        Me.ButtonTransform2B.Name = Charting.StringTable2.GetText(179172)
-        Me.ButtonTransform2B.Size = New System.Drawing.Size(26, 26)
-        Me.ButtonTransform2B.TabIndex = 38
-        Me.ButtonTransform2B.Tag = Charting.StringTable2.GetText(179215)
-        Me.ButtonTransform2B.UseVisualStyleBackColor = True
+        Me.Btn_RangeValFunction2.Image = Charting.ImageResources.Data_Transformation
+        Me.Btn_RangeValFunction2.Location = New System.Drawing.Point(434, 106)
+        Me.Btn_RangeValFunction2.Name = Charting.StringTable2.GetText(179172)
+        Me.Btn_RangeValFunction2.Size = New System.Drawing.Size(26, 26)
+        Me.Btn_RangeValFunction2.TabIndex = 38
+        Me.Btn_RangeValFunction2.Tag = Charting.StringTable2.GetText(179215)
+        Me.Btn_RangeValFunction2.UseVisualStyleBackColor = True
         '
-        'ComboValue2B
+        'ComboBox_RangeVal2
         '
-        Me.ComboValue2B.BackColor = System.Drawing.Color.White
-        Me.ComboValue2B.FormattingEnabled = True
-        Me.ComboValue2B.Location = New System.Drawing.Point(228, 107)
-        Me.ComboValue2B.Name = Charting.StringTable2.GetText(179222)
-        Me.ComboValue2B.Size = New System.Drawing.Size(203, 24)
-        Me.ComboValue2B.TabIndex = 37
-        Me.ComboValue2B.Tag = Charting.StringTable2.GetText(179259)
+        Me.ComboBox_RangeVal2.BackColor = System.Drawing.Color.White
+        Me.ComboBox_RangeVal2.FormattingEnabled = True
+        Me.ComboBox_RangeVal2.Location = New System.Drawing.Point(228, 107)
+        Me.ComboBox_RangeVal2.Name = Charting.StringTable2.GetText(179222)
+        Me.ComboBox_RangeVal2.Size = New System.Drawing.Size(203, 24)
+        Me.ComboBox_RangeVal2.TabIndex = 37
+        Me.ComboBox_RangeVal2.Tag = Charting.StringTable2.GetText(179259)
         '
-        'ComboCondition2B
+        'ComboBox_RangeLogic2
         '
-        Me.ComboCondition2B.BackColor = System.Drawing.Color.White
-        Me.ComboCondition2B.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.ComboCondition2B.FormattingEnabled = True
-        Me.ComboCondition2B.Items.AddRange(New Object() {Charting.StringTable2.GetText(179266), Charting.StringTable2.GetText(179293), Charting.StringTable2.GetText(179346), Charting.StringTable2.GetText(179371), Charting.StringTable2.GetText(179406), Charting.StringTable2.GetText(179439)})
-        Me.ComboCondition2B.Location = New System.Drawing.Point(5, 107)
-        Me.ComboCondition2B.Name = Charting.StringTable2.GetText(179498)
-        Me.ComboCondition2B.Size = New System.Drawing.Size(217, 24)
-        Me.ComboCondition2B.TabIndex = 36
-        Me.ComboCondition2B.Tag = Charting.StringTable2.GetText(179539)
+        Me.ComboBox_RangeLogic2.BackColor = System.Drawing.Color.White
+        Me.ComboBox_RangeLogic2.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.ComboBox_RangeLogic2.FormattingEnabled = True
+        Me.ComboBox_RangeLogic2.Items.AddRange(New Object() {Charting.StringTable2.GetText(179266), Charting.StringTable2.GetText(179293), Charting.StringTable2.GetText(179346), Charting.StringTable2.GetText(179371), Charting.StringTable2.GetText(179406), Charting.StringTable2.GetText(179439)})
+        Me.ComboBox_RangeLogic2.Location = New System.Drawing.Point(5, 107)
+        Me.ComboBox_RangeLogic2.Name = Charting.StringTable2.GetText(179498)
+        Me.ComboBox_RangeLogic2.Size = New System.Drawing.Size(217, 24)
+        Me.ComboBox_RangeLogic2.TabIndex = 36
+        Me.ComboBox_RangeLogic2.Tag = Charting.StringTable2.GetText(179539)
         '
-        'LabelPage2
+        'Label_RangeVar
         '
-        Me.LabelPage2.AutoSize = True
-        Me.LabelPage2.Location = New System.Drawing.Point(2, 31)
-        Me.LabelPage2.Name = Charting.StringTable2.GetText(179546)
-        Me.LabelPage2.Size = New System.Drawing.Size(201, 16)
-        Me.LabelPage2.TabIndex = 176
-        Me.LabelPage2.Text = Charting.StringTable2.GetText(179575)
+        Me.Label_RangeVar.AutoSize = True
+        Me.Label_RangeVar.Location = New System.Drawing.Point(2, 31)
+        Me.Label_RangeVar.Name = Charting.StringTable2.GetText(179546)
+        Me.Label_RangeVar.Size = New System.Drawing.Size(201, 16)
+        Me.Label_RangeVar.TabIndex = 176
+        Me.Label_RangeVar.Text = Charting.StringTable2.GetText(179575)
         '
-        'ComboCondition2A
+        'ComboBox_RangeLogic1
         '
-        Me.ComboCondition2A.BackColor = System.Drawing.Color.White
-        Me.ComboCondition2A.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.ComboCondition2A.FormattingEnabled = True
-        Me.ComboCondition2A.Items.AddRange(New Object() {Charting.StringTable2.GetText(179266), Charting.StringTable2.GetText(179293), Charting.StringTable2.GetText(179346), Charting.StringTable2.GetText(179371), Charting.StringTable2.GetText(179406), Charting.StringTable2.GetText(179439)})
-        Me.ComboCondition2A.Location = New System.Drawing.Point(5, 51)
-        Me.ComboCondition2A.Name = Charting.StringTable2.GetText(179634)
-        Me.ComboCondition2A.Size = New System.Drawing.Size(217, 24)
-        Me.ComboCondition2A.TabIndex = 31
-        Me.ComboCondition2A.Tag = Charting.StringTable2.GetText(179539)
+        Me.ComboBox_RangeLogic1.BackColor = System.Drawing.Color.White
+        Me.ComboBox_RangeLogic1.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.ComboBox_RangeLogic1.FormattingEnabled = True
+        Me.ComboBox_RangeLogic1.Items.AddRange(New Object() {Charting.StringTable2.GetText(179266), Charting.StringTable2.GetText(179293), Charting.StringTable2.GetText(179346), Charting.StringTable2.GetText(179371), Charting.StringTable2.GetText(179406), Charting.StringTable2.GetText(179439)})
+        Me.ComboBox_RangeLogic1.Location = New System.Drawing.Point(5, 51)
+        Me.ComboBox_RangeLogic1.Name = Charting.StringTable2.GetText(179634)
+        Me.ComboBox_RangeLogic1.Size = New System.Drawing.Size(217, 24)
+        Me.ComboBox_RangeLogic1.TabIndex = 31
+        Me.ComboBox_RangeLogic1.Tag = Charting.StringTable2.GetText(179539)
         '
-        'ButtonTransform2A
+        'Btn_RangeValFunction1
         '
-        Me.ButtonTransform2A.Image = Charting.ImageResources.Data_Transformation
-        Me.ButtonTransform2A.Location = New System.Drawing.Point(434, 50)
-        Me.ButtonTransform2A.Name = Charting.StringTable2.GetText(179675)
-        Me.ButtonTransform2A.Size = New System.Drawing.Size(26, 26)
-        Me.ButtonTransform2A.TabIndex = 33
-        Me.ButtonTransform2A.Tag = Charting.StringTable2.GetText(179215)
-        Me.ButtonTransform2A.UseVisualStyleBackColor = True
+        Me.Btn_RangeValFunction1.Image = Charting.ImageResources.Data_Transformation
+        Me.Btn_RangeValFunction1.Location = New System.Drawing.Point(434, 50)
+        Me.Btn_RangeValFunction1.Name = Charting.StringTable2.GetText(179675)
+        Me.Btn_RangeValFunction1.Size = New System.Drawing.Size(26, 26)
+        Me.Btn_RangeValFunction1.TabIndex = 33
+        Me.Btn_RangeValFunction1.Tag = Charting.StringTable2.GetText(179215)
+        Me.Btn_RangeValFunction1.UseVisualStyleBackColor = True
         '
-        'ComboValue2A
+        'ComboBox_RangeVal1
         '
-        Me.ComboValue2A.BackColor = System.Drawing.Color.White
-        Me.ComboValue2A.FormattingEnabled = True
-        Me.ComboValue2A.Location = New System.Drawing.Point(228, 51)
-        Me.ComboValue2A.Name = Charting.StringTable2.GetText(179718)
-        Me.ComboValue2A.Size = New System.Drawing.Size(203, 24)
-        Me.ComboValue2A.TabIndex = 32
-        Me.ComboValue2A.Tag = Charting.StringTable2.GetText(179259)
+        Me.ComboBox_RangeVal1.BackColor = System.Drawing.Color.White
+        Me.ComboBox_RangeVal1.FormattingEnabled = True
+        Me.ComboBox_RangeVal1.Location = New System.Drawing.Point(228, 51)
+        Me.ComboBox_RangeVal1.Name = Charting.StringTable2.GetText(179718)
+        Me.ComboBox_RangeVal1.Size = New System.Drawing.Size(203, 24)
+        Me.ComboBox_RangeVal1.TabIndex = 32
+        Me.ComboBox_RangeVal1.Tag = Charting.StringTable2.GetText(179259)
         '
-        'HeadingPage2
+        'Heading_RangeCondition
         '
-        Me.HeadingPage2.Dock = System.Windows.Forms.DockStyle.Top
-        Me.HeadingPage2.LabelText = Charting.StringTable2.GetText(179755)
-        Me.HeadingPage2.Location = New System.Drawing.Point(0, 0)
-        Me.HeadingPage2.Name = Charting.StringTable2.GetText(179786)
-        Me.HeadingPage2.Size = New System.Drawing.Size(706, 21)
-        Me.HeadingPage2.TabIndex = 167
+        Me.Heading_RangeCondition.Dock = System.Windows.Forms.DockStyle.Top
+        Me.Heading_RangeCondition.LabelText = Charting.StringTable2.GetText(179755)
+        Me.Heading_RangeCondition.Location = New System.Drawing.Point(0, 0)
+        Me.Heading_RangeCondition.Name = Charting.StringTable2.GetText(179786)
+        Me.Heading_RangeCondition.Size = New System.Drawing.Size(706, 21)
+        Me.Heading_RangeCondition.TabIndex = 167
         '
         'TabPage3
         '
-        Me.TabPage3.Controls.Add(Me.PanelPage3)
+        Me.TabPage3.Controls.Add(Me.Panel_AdvancedCondition)
         Me.TabPage3.Location = New System.Drawing.Point(4, 25)
         Me.TabPage3.Name = Charting.StringTable2.GetText(108843)
         Me.TabPage3.Size = New System.Drawing.Size(706, 352)
@@ -533,458 +533,458 @@ Partial Public NotInheritable Class FilterEditFrmNew
         Me.TabPage3.Text = Charting.StringTable2.GetText(179831)
         Me.TabPage3.UseVisualStyleBackColor = True
         '
-        'PanelPage3
-        '
-        Me.PanelPage3.Controls.Add(Me.PanelKeypad)
-        Me.PanelPage3.Controls.Add(Me.ButtonExpression2)
-        Me.PanelPage3.Controls.Add(Me.ButtonExpression1)
-        Me.PanelPage3.Controls.Add(Me.PanelFunctions)
-        Me.PanelPage3.Controls.Add(Me.ButtonInsert)
-        Me.PanelPage3.Controls.Add(Me.PanelExpressionBorder)
-        Me.PanelPage3.Controls.Add(Me.HeadingPage3)
-        Me.PanelPage3.Controls.Add(Me.LabelPage3)
-        Me.PanelPage3.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.PanelPage3.Location = New System.Drawing.Point(0, 0)
-        Me.PanelPage3.Name = Charting.StringTable2.GetText(179846)
-        Me.PanelPage3.Size = New System.Drawing.Size(706, 352)
-        Me.PanelPage3.TabIndex = 40
-        Me.PanelPage3.Visible = False
-        '
-        'PanelKeypad
-        '
-        Me.PanelKeypad.BackColor = System.Drawing.Color.Gainsboro
-        Me.PanelKeypad.BorderColor = System.Drawing.Color.Gray
-        Me.PanelKeypad.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
-        Me.PanelKeypad.Controls.Add(Me.KeyButton11)
-        Me.PanelKeypad.Controls.Add(Me.KeyButton1)
-        Me.PanelKeypad.Controls.Add(Me.KeyButton10)
-        Me.PanelKeypad.Controls.Add(Me.KeyButton6)
-        Me.PanelKeypad.Controls.Add(Me.KeyButton9)
-        Me.PanelKeypad.Controls.Add(Me.KeyButton20)
-        Me.PanelKeypad.Controls.Add(Me.KeyButton14)
-        Me.PanelKeypad.Controls.Add(Me.KeyButton2)
-        Me.PanelKeypad.Controls.Add(Me.KeyButton5)
-        Me.PanelKeypad.Controls.Add(Me.KeyButton19)
-        Me.PanelKeypad.Controls.Add(Me.KeyButton18)
-        Me.PanelKeypad.Controls.Add(Me.KeyButton12)
-        Me.PanelKeypad.Controls.Add(Me.KeyButton13)
-        Me.PanelKeypad.Controls.Add(Me.KeyButton3)
-        Me.PanelKeypad.Controls.Add(Me.KeyButton8)
-        Me.PanelKeypad.Controls.Add(Me.KeyButton7)
-        Me.PanelKeypad.Controls.Add(Me.KeyButton17)
-        Me.PanelKeypad.Controls.Add(Me.KeyButton15)
-        Me.PanelKeypad.Controls.Add(Me.KeyButton16)
-        Me.PanelKeypad.Controls.Add(Me.KeyButton4)
-        Me.PanelKeypad.Curvature = 3
-        Me.PanelKeypad.Location = New System.Drawing.Point(508, 115)
-        Me.PanelKeypad.Margin = New System.Windows.Forms.Padding(3, 3, 3, 25)
-        Me.PanelKeypad.Name = Charting.StringTable2.GetText(179893)
-        Me.PanelKeypad.Size = New System.Drawing.Size(193, 230)
-        Me.PanelKeypad.TabIndex = 47
-        '
-        'KeyButton11
-        '
-        Me.KeyButton11.Location = New System.Drawing.Point(41, 78)
-        Me.KeyButton11.Margin = New System.Windows.Forms.Padding(0)
-        Me.KeyButton11.Name = Charting.StringTable2.GetText(179922)
-        Me.KeyButton11.Size = New System.Drawing.Size(37, 37)
-        Me.KeyButton11.TabIndex = 11
-        Me.KeyButton11.Tag = Charting.StringTable2.GetText(179935)
-        Me.KeyButton11.Text = Charting.StringTable2.GetText(179942)
-        Me.ToolTip1.SetToolTip(Me.KeyButton11, Charting.StringTable2.GetText(179945))
-        Me.KeyButton11.UseVisualStyleBackColor = True
-        '
-        'KeyButton1
-        '
-        Me.KeyButton1.Location = New System.Drawing.Point(4, 4)
-        Me.KeyButton1.Margin = New System.Windows.Forms.Padding(0)
-        Me.KeyButton1.Name = Charting.StringTable2.GetText(179996)
-        Me.KeyButton1.Size = New System.Drawing.Size(37, 37)
-        Me.KeyButton1.TabIndex = 1
-        Me.KeyButton1.Tag = Charting.StringTable2.GetText(180009)
-        Me.KeyButton1.Text = Charting.StringTable2.GetText(180016)
-        Me.ToolTip1.SetToolTip(Me.KeyButton1, Charting.StringTable2.GetText(180019))
-        Me.KeyButton1.UseVisualStyleBackColor = True
-        '
-        'KeyButton10
-        '
-        Me.KeyButton10.Location = New System.Drawing.Point(4, 78)
-        Me.KeyButton10.Margin = New System.Windows.Forms.Padding(0)
-        Me.KeyButton10.Name = Charting.StringTable2.GetText(180038)
-        Me.KeyButton10.Size = New System.Drawing.Size(37, 37)
-        Me.KeyButton10.TabIndex = 10
-        Me.KeyButton10.Tag = Charting.StringTable2.GetText(180051)
-        Me.KeyButton10.Text = Charting.StringTable2.GetText(180058)
-        Me.ToolTip1.SetToolTip(Me.KeyButton10, Charting.StringTable2.GetText(178883))
-        Me.KeyButton10.UseVisualStyleBackColor = True
-        '
-        'KeyButton6
-        '
-        Me.KeyButton6.Location = New System.Drawing.Point(41, 41)
-        Me.KeyButton6.Margin = New System.Windows.Forms.Padding(0)
-        Me.KeyButton6.Name = Charting.StringTable2.GetText(180061)
-        Me.KeyButton6.Size = New System.Drawing.Size(37, 37)
-        Me.KeyButton6.TabIndex = 6
-        Me.KeyButton6.Tag = Charting.StringTable2.GetText(180076)
-        Me.KeyButton6.Text = Charting.StringTable2.GetText(180083)
-        Me.ToolTip1.SetToolTip(Me.KeyButton6, Charting.StringTable2.GetText(180086))
-        Me.KeyButton6.UseVisualStyleBackColor = True
-        '
-        'KeyButton9
-        '
-        Me.KeyButton9.Location = New System.Drawing.Point(152, 41)
-        Me.KeyButton9.Margin = New System.Windows.Forms.Padding(0)
-        Me.KeyButton9.Name = Charting.StringTable2.GetText(180161)
-        Me.KeyButton9.Size = New System.Drawing.Size(37, 37)
-        Me.KeyButton9.TabIndex = 9
-        Me.KeyButton9.Tag = Charting.StringTable2.GetText(180176)
-        Me.KeyButton9.Text = Charting.StringTable2.GetText(180183)
-        Me.ToolTip1.SetToolTip(Me.KeyButton9, Charting.StringTable2.GetText(180186))
-        Me.KeyButton9.UseVisualStyleBackColor = True
-        '
-        'KeyButton20
-        '
-        Me.KeyButton20.Location = New System.Drawing.Point(97, 189)
-        Me.KeyButton20.Margin = New System.Windows.Forms.Padding(0)
-        Me.KeyButton20.Name = Charting.StringTable2.GetText(180217)
-        Me.KeyButton20.Size = New System.Drawing.Size(92, 37)
-        Me.KeyButton20.TabIndex = 20
-        Me.KeyButton20.Tag = Charting.StringTable2.GetText(180232)
-        Me.KeyButton20.Text = Charting.StringTable2.GetText(180239)
-        Me.ToolTip1.SetToolTip(Me.KeyButton20, Charting.StringTable2.GetText(180262))
-        Me.KeyButton20.UseVisualStyleBackColor = True
-        '
-        'KeyButton14
-        '
-        Me.KeyButton14.Image = Charting.ImageResources.Data_Transformation
-        Me.KeyButton14.Location = New System.Drawing.Point(152, 78)
-        Me.KeyButton14.Margin = New System.Windows.Forms.Padding(0)
-        Me.KeyButton14.Name = Charting.StringTable2.GetText(180416)
-        Me.KeyButton14.Size = New System.Drawing.Size(37, 37)
-        Me.KeyButton14.TabIndex = 14
-        Me.KeyButton14.Tag = Charting.StringTable2.GetText(180441)
-        Me.ToolTip1.SetToolTip(Me.KeyButton14, Charting.StringTable2.GetText(180448))
-        Me.KeyButton14.UseVisualStyleBackColor = True
-        '
-        'KeyButton2
-        '
-        Me.KeyButton2.Location = New System.Drawing.Point(41, 4)
-        Me.KeyButton2.Margin = New System.Windows.Forms.Padding(0)
-        Me.KeyButton2.Name = Charting.StringTable2.GetText(180499)
-        Me.KeyButton2.Size = New System.Drawing.Size(37, 37)
-        Me.KeyButton2.TabIndex = 2
-        Me.KeyButton2.Tag = Charting.StringTable2.GetText(180512)
-        Me.KeyButton2.Text = Charting.StringTable2.GetText(180519)
-        Me.ToolTip1.SetToolTip(Me.KeyButton2, Charting.StringTable2.GetText(180522))
-        Me.KeyButton2.UseVisualStyleBackColor = True
-        '
-        'KeyButton5
-        '
-        Me.KeyButton5.Location = New System.Drawing.Point(4, 41)
-        Me.KeyButton5.Margin = New System.Windows.Forms.Padding(0)
-        Me.KeyButton5.Name = Charting.StringTable2.GetText(180547)
-        Me.KeyButton5.Size = New System.Drawing.Size(37, 37)
-        Me.KeyButton5.TabIndex = 5
-        Me.KeyButton5.Tag = Charting.StringTable2.GetText(180562)
-        Me.KeyButton5.Text = Charting.StringTable2.GetText(180569)
-        Me.ToolTip1.SetToolTip(Me.KeyButton5, Charting.StringTable2.GetText(180572))
-        Me.KeyButton5.UseVisualStyleBackColor = True
-        '
-        'KeyButton19
-        '
-        Me.KeyButton19.Location = New System.Drawing.Point(4, 189)
-        Me.KeyButton19.Margin = New System.Windows.Forms.Padding(0)
-        Me.KeyButton19.Name = Charting.StringTable2.GetText(180641)
-        Me.KeyButton19.Size = New System.Drawing.Size(93, 37)
-        Me.KeyButton19.TabIndex = 19
-        Me.KeyButton19.Tag = Charting.StringTable2.GetText(180658)
-        Me.KeyButton19.Text = Charting.StringTable2.GetText(180665)
-        Me.ToolTip1.SetToolTip(Me.KeyButton19, Charting.StringTable2.GetText(180690))
-        Me.KeyButton19.UseVisualStyleBackColor = True
-        '
-        'KeyButton18
-        '
-        Me.KeyButton18.Location = New System.Drawing.Point(97, 152)
-        Me.KeyButton18.Margin = New System.Windows.Forms.Padding(0)
-        Me.KeyButton18.Name = Charting.StringTable2.GetText(180846)
-        Me.KeyButton18.Size = New System.Drawing.Size(92, 37)
-        Me.KeyButton18.TabIndex = 18
-        Me.KeyButton18.Tag = Charting.StringTable2.GetText(180861)
-        Me.KeyButton18.Text = Charting.StringTable2.GetText(180868)
-        Me.ToolTip1.SetToolTip(Me.KeyButton18, Charting.StringTable2.GetText(180881))
-        Me.KeyButton18.UseVisualStyleBackColor = True
-        '
-        'KeyButton12
-        '
-        Me.KeyButton12.Location = New System.Drawing.Point(78, 78)
-        Me.KeyButton12.Margin = New System.Windows.Forms.Padding(0)
-        Me.KeyButton12.Name = Charting.StringTable2.GetText(180976)
-        Me.KeyButton12.Size = New System.Drawing.Size(37, 37)
-        Me.KeyButton12.TabIndex = 12
-        Me.KeyButton12.Tag = Charting.StringTable2.GetText(180997)
-        Me.KeyButton12.Text = Charting.StringTable2.GetText(181004)
-        Me.ToolTip1.SetToolTip(Me.KeyButton12, Charting.StringTable2.GetText(181011))
-        Me.KeyButton12.UseVisualStyleBackColor = True
-        '
-        'KeyButton13
-        '
-        Me.KeyButton13.Location = New System.Drawing.Point(115, 78)
-        Me.KeyButton13.Margin = New System.Windows.Forms.Padding(0)
-        Me.KeyButton13.Name = Charting.StringTable2.GetText(181098)
-        Me.KeyButton13.Size = New System.Drawing.Size(37, 37)
-        Me.KeyButton13.TabIndex = 13
-        Me.KeyButton13.Tag = Charting.StringTable2.GetText(181121)
-        Me.KeyButton13.Text = Charting.StringTable2.GetText(181128)
-        Me.ToolTip1.SetToolTip(Me.KeyButton13, Charting.StringTable2.GetText(181135))
-        Me.KeyButton13.UseVisualStyleBackColor = True
-        '
-        'KeyButton3
-        '
-        Me.KeyButton3.Location = New System.Drawing.Point(78, 4)
-        Me.KeyButton3.Margin = New System.Windows.Forms.Padding(0)
-        Me.KeyButton3.Name = Charting.StringTable2.GetText(181218)
-        Me.KeyButton3.Size = New System.Drawing.Size(74, 37)
-        Me.KeyButton3.TabIndex = 3
-        Me.KeyButton3.Tag = Charting.StringTable2.GetText(181235)
-        Me.KeyButton3.Text = Charting.StringTable2.GetText(181242)
-        Me.ToolTip1.SetToolTip(Me.KeyButton3, Charting.StringTable2.GetText(181245))
-        Me.KeyButton3.UseVisualStyleBackColor = True
-        '
-        'KeyButton8
-        '
-        Me.KeyButton8.Location = New System.Drawing.Point(115, 41)
-        Me.KeyButton8.Margin = New System.Windows.Forms.Padding(0)
-        Me.KeyButton8.Name = Charting.StringTable2.GetText(181254)
-        Me.KeyButton8.Size = New System.Drawing.Size(37, 37)
-        Me.KeyButton8.TabIndex = 8
-        Me.KeyButton8.Tag = Charting.StringTable2.GetText(181269)
-        Me.KeyButton8.Text = Charting.StringTable2.GetText(175667)
-        Me.ToolTip1.SetToolTip(Me.KeyButton8, Charting.StringTable2.GetText(181276))
-        Me.KeyButton8.UseVisualStyleBackColor = True
-        '
-        'KeyButton7
-        '
-        Me.KeyButton7.Location = New System.Drawing.Point(78, 41)
-        Me.KeyButton7.Margin = New System.Windows.Forms.Padding(0)
-        Me.KeyButton7.Name = Charting.StringTable2.GetText(181289)
-        Me.KeyButton7.Size = New System.Drawing.Size(37, 37)
-        Me.KeyButton7.TabIndex = 7
-        Me.KeyButton7.Tag = Charting.StringTable2.GetText(181306)
-        Me.KeyButton7.Text = Charting.StringTable2.GetText(181313)
-        Me.ToolTip1.SetToolTip(Me.KeyButton7, Charting.StringTable2.GetText(181316))
-        Me.KeyButton7.UseVisualStyleBackColor = True
-        '
-        'KeyButton17
-        '
-        Me.KeyButton17.Location = New System.Drawing.Point(4, 152)
-        Me.KeyButton17.Margin = New System.Windows.Forms.Padding(0)
-        Me.KeyButton17.Name = Charting.StringTable2.GetText(181333)
-        Me.KeyButton17.Size = New System.Drawing.Size(93, 37)
-        Me.KeyButton17.TabIndex = 17
-        Me.KeyButton17.Tag = Charting.StringTable2.GetText(181350)
-        Me.KeyButton17.Text = Charting.StringTable2.GetText(181357)
-        Me.ToolTip1.SetToolTip(Me.KeyButton17, Charting.StringTable2.GetText(181372))
-        Me.KeyButton17.UseVisualStyleBackColor = True
-        '
-        'KeyButton15
-        '
-        Me.KeyButton15.Location = New System.Drawing.Point(4, 115)
-        Me.KeyButton15.Margin = New System.Windows.Forms.Padding(0)
-        Me.KeyButton15.Name = Charting.StringTable2.GetText(181469)
-        Me.KeyButton15.Size = New System.Drawing.Size(93, 37)
-        Me.KeyButton15.TabIndex = 15
-        Me.KeyButton15.Tag = Charting.StringTable2.GetText(181486)
-        Me.KeyButton15.Text = Charting.StringTable2.GetText(181493)
-        Me.ToolTip1.SetToolTip(Me.KeyButton15, Charting.StringTable2.GetText(181500))
-        Me.KeyButton15.UseVisualStyleBackColor = True
-        '
-        'KeyButton16
-        '
-        Me.KeyButton16.Location = New System.Drawing.Point(97, 115)
-        Me.KeyButton16.Margin = New System.Windows.Forms.Padding(0)
-        Me.KeyButton16.Name = Charting.StringTable2.GetText(181569)
-        Me.KeyButton16.Size = New System.Drawing.Size(92, 37)
-        Me.KeyButton16.TabIndex = 16
-        Me.KeyButton16.Tag = Charting.StringTable2.GetText(181584)
-        Me.KeyButton16.Text = Charting.StringTable2.GetText(181591)
-        Me.ToolTip1.SetToolTip(Me.KeyButton16, Charting.StringTable2.GetText(181596))
-        Me.KeyButton16.UseVisualStyleBackColor = True
-        '
-        'KeyButton4
-        '
-        Me.KeyButton4.Location = New System.Drawing.Point(152, 4)
-        Me.KeyButton4.Margin = New System.Windows.Forms.Padding(0)
-        Me.KeyButton4.Name = Charting.StringTable2.GetText(181663)
-        Me.KeyButton4.Size = New System.Drawing.Size(37, 37)
-        Me.KeyButton4.TabIndex = 4
-        Me.KeyButton4.Tag = Charting.StringTable2.GetText(181682)
-        Me.KeyButton4.Text = Charting.StringTable2.GetText(171998)
-        Me.ToolTip1.SetToolTip(Me.KeyButton4, Charting.StringTable2.GetText(181689))
-        Me.KeyButton4.UseVisualStyleBackColor = True
-        '
-        'ButtonExpression2
-        '
-        Me.ButtonExpression2.Location = New System.Drawing.Point(631, 24)
-        Me.ButtonExpression2.Margin = New System.Windows.Forms.Padding(5)
-        Me.ButtonExpression2.Name = Charting.StringTable2.GetText(181700)
-        Me.ButtonExpression2.Size = New System.Drawing.Size(71, 25)
-        Me.ButtonExpression2.TabIndex = 44
-        Me.ButtonExpression2.Tag = Charting.StringTable2.GetText(181719)
-        Me.ButtonExpression2.Text = Charting.StringTable2.GetText(181726)
-        Me.ButtonExpression2.UseVisualStyleBackColor = True
-        '
-        'ButtonExpression1
-        '
-        Me.ButtonExpression1.Location = New System.Drawing.Point(559, 24)
-        Me.ButtonExpression1.Margin = New System.Windows.Forms.Padding(5)
-        Me.ButtonExpression1.Name = Charting.StringTable2.GetText(181739)
-        Me.ButtonExpression1.Size = New System.Drawing.Size(71, 25)
-        Me.ButtonExpression1.TabIndex = 43
-        Me.ButtonExpression1.Tag = Charting.StringTable2.GetText(181758)
-        Me.ButtonExpression1.Text = Charting.StringTable2.GetText(181765)
-        Me.ButtonExpression1.UseVisualStyleBackColor = True
-        '
-        'PanelFunctions
-        '
-        Me.PanelFunctions.BackColor = System.Drawing.Color.Gainsboro
-        Me.PanelFunctions.BorderColor = System.Drawing.Color.Gray
-        Me.PanelFunctions.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
-        Me.PanelFunctions.Controls.Add(Me.LabelColumns3)
-        Me.PanelFunctions.Controls.Add(Me.SpinColumns3)
-        Me.PanelFunctions.Controls.Add(Me.LabelFunctions)
-        Me.PanelFunctions.Controls.Add(Me.ListFunctions)
-        Me.PanelFunctions.Controls.Add(Me.CheckBoxPage3)
-        Me.PanelFunctions.Controls.Add(Me.LabelCheck3)
-        Me.PanelFunctions.Curvature = 3
-        Me.PanelFunctions.Location = New System.Drawing.Point(5, 151)
-        Me.PanelFunctions.Margin = New System.Windows.Forms.Padding(3, 3, 3, 25)
-        Me.PanelFunctions.Name = Charting.StringTable2.GetText(181778)
-        Me.PanelFunctions.Size = New System.Drawing.Size(493, 194)
-        Me.PanelFunctions.TabIndex = 45
-        '
-        'LabelColumns3
-        '
-        Me.LabelColumns3.AutoSize = True
-        Me.LabelColumns3.Location = New System.Drawing.Point(5, 162)
-        Me.LabelColumns3.Name = Charting.StringTable2.GetText(2607)
-        Me.LabelColumns3.Size = New System.Drawing.Size(143, 16)
-        Me.LabelColumns3.TabIndex = 44
-        Me.LabelColumns3.Text = Charting.StringTable2.GetText(181807)
-        '
-        'SpinColumns3
-        '
-        Me.SpinColumns3.Location = New System.Drawing.Point(154, 160)
-        Me.SpinColumns3.Maximum = New Decimal(New Integer() {10, 0, 0, 0})
-        Me.SpinColumns3.Minimum = New Decimal(New Integer() {1, 0, 0, 0})
-        Me.SpinColumns3.Name = Charting.StringTable2.GetText(181854)
-        Me.SpinColumns3.Size = New System.Drawing.Size(46, 24)
-        Me.SpinColumns3.TabIndex = 2
-        Me.SpinColumns3.Tag = Charting.StringTable2.GetText(178437)
-        Me.SpinColumns3.Value = New Decimal(New Integer() {5, 0, 0, 0})
-        '
-        'LabelFunctions
-        '
-        Me.LabelFunctions.AutoSize = True
-        Me.LabelFunctions.Location = New System.Drawing.Point(5, 5)
-        Me.LabelFunctions.Margin = New System.Windows.Forms.Padding(5)
-        Me.LabelFunctions.Name = Charting.StringTable2.GetText(464)
-        Me.LabelFunctions.Size = New System.Drawing.Size(62, 16)
-        Me.LabelFunctions.TabIndex = 8
-        Me.LabelFunctions.Text = Charting.StringTable2.GetText(121240)
-        '
-        'ListFunctions
-        '
-        Me.ListFunctions.BackColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(229, Byte), Integer))
-        Me.ListFunctions.FormattingEnabled = True
-        Me.ListFunctions.ItemHeight = 16
-        Me.ListFunctions.Location = New System.Drawing.Point(8, 25)
-        Me.ListFunctions.Margin = New System.Windows.Forms.Padding(5)
-        Me.ListFunctions.Name = Charting.StringTable2.GetText(181891)
-        Me.ListFunctions.ScrollAlwaysVisible = True
-        Me.ListFunctions.Size = New System.Drawing.Size(477, 132)
-        Me.ListFunctions.TabIndex = 1
-        Me.ListFunctions.Tag = Charting.StringTable2.GetText(181926)
-        '
-        'CheckBoxPage3
-        '
-        Me.CheckBoxPage3.AutoSize = True
-        Me.CheckBoxPage3.Location = New System.Drawing.Point(437, 161)
-        Me.CheckBoxPage3.Name = Charting.StringTable2.GetText(181933)
-        Me.CheckBoxPage3.Size = New System.Drawing.Size(54, 20)
-        Me.CheckBoxPage3.TabIndex = 3
-        Me.CheckBoxPage3.Tag = Charting.StringTable2.GetText(181952)
-        Me.CheckBoxPage3.Text = Charting.StringTable2.GetText(181959)
-        Me.CheckBoxPage3.UseVisualStyleBackColor = True
-        '
-        'LabelCheck3
-        '
-        Me.LabelCheck3.AutoSize = True
-        Me.LabelCheck3.Location = New System.Drawing.Point(310, 162)
-        Me.LabelCheck3.Margin = New System.Windows.Forms.Padding(5)
-        Me.LabelCheck3.Name = Charting.StringTable2.GetText(500)
-        Me.LabelCheck3.Size = New System.Drawing.Size(115, 16)
-        Me.LabelCheck3.TabIndex = 43
-        Me.LabelCheck3.Text = Charting.StringTable2.GetText(181968)
-        '
-        'ButtonInsert
-        '
-        Me.ButtonInsert.Image = Charting.ImageResources.Arrow_Up
-        Me.ButtonInsert.Location = New System.Drawing.Point(233, 109)
-        Me.ButtonInsert.Margin = New System.Windows.Forms.Padding(5)
-        Me.ButtonInsert.Name = Charting.StringTable2.GetText(182001)
-        Me.ButtonInsert.Size = New System.Drawing.Size(36, 36)
-        Me.ButtonInsert.TabIndex = 46
-        Me.ButtonInsert.Tag = Charting.StringTable2.GetText(182038)
-        Me.ButtonInsert.UseVisualStyleBackColor = True
-        '
-        'PanelExpressionBorder
-        '
-        Me.PanelExpressionBorder.Controls.Add(Me.RichTextExpression)
-        Me.PanelExpressionBorder.Dock = System.Windows.Forms.DockStyle.None
-        Me.PanelExpressionBorder.Location = New System.Drawing.Point(5, 51)
-        Me.PanelExpressionBorder.Margin = New System.Windows.Forms.Padding(5)
-        Me.PanelExpressionBorder.Name = Charting.StringTable2.GetText(7021)
-        Me.PanelExpressionBorder.Padding = New System.Windows.Forms.Padding(1)
-        Me.PanelExpressionBorder.Size = New System.Drawing.Size(696, 53)
-        Me.PanelExpressionBorder.TabIndex = 41
-        '
-        'RichTextExpression
-        '
-        Me.RichTextExpression.BorderStyle = System.Windows.Forms.BorderStyle.None
-        Me.RichTextExpression.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.RichTextExpression.Font = New System.Drawing.Font(Charting.StringTable2.GetText(261), 8.0!)
-        Me.RichTextExpression.HideSelection = False
-        Me.RichTextExpression.Location = New System.Drawing.Point(1, 1)
-        Me.RichTextExpression.Margin = New System.Windows.Forms.Padding(5)
-        Me.RichTextExpression.Name = Charting.StringTable2.GetText(182045)
-        Me.RichTextExpression.ScrollBars = System.Windows.Forms.RichTextBoxScrollBars.Vertical
-        Me.RichTextExpression.Size = New System.Drawing.Size(694, 51)
-        Me.RichTextExpression.TabIndex = 42
-        Me.RichTextExpression.Tag = Charting.StringTable2.GetText(182090)
-        Me.RichTextExpression.Text = ""
-        '
-        'HeadingPage3
-        '
-        Me.HeadingPage3.Dock = System.Windows.Forms.DockStyle.Top
-        Me.HeadingPage3.LabelText = Charting.StringTable2.GetText(182097)
-        Me.HeadingPage3.Location = New System.Drawing.Point(0, 0)
-        Me.HeadingPage3.Name = Charting.StringTable2.GetText(182134)
-        Me.HeadingPage3.Size = New System.Drawing.Size(706, 21)
-        Me.HeadingPage3.TabIndex = 168
-        '
-        'LabelPage3
-        '
-        Me.LabelPage3.AutoSize = True
-        Me.LabelPage3.Location = New System.Drawing.Point(2, 31)
-        Me.LabelPage3.Margin = New System.Windows.Forms.Padding(5)
-        Me.LabelPage3.Name = Charting.StringTable2.GetText(182185)
-        Me.LabelPage3.Size = New System.Drawing.Size(291, 16)
-        Me.LabelPage3.TabIndex = 8
-        Me.LabelPage3.Text = Charting.StringTable2.GetText(182232)
+        'Panel_AdvancedCondition
+        '
+        Me.Panel_AdvancedCondition.Controls.Add(Me.PanelCurvedNC1)
+        Me.Panel_AdvancedCondition.Controls.Add(Me.Btn_Reset)
+        Me.Panel_AdvancedCondition.Controls.Add(Me.Btn_Clear)
+        Me.Panel_AdvancedCondition.Controls.Add(Me.PanelCurvedNC3)
+        Me.Panel_AdvancedCondition.Controls.Add(Me.Btn_InsertVariable)
+        Me.Panel_AdvancedCondition.Controls.Add(Me.PanelBlueBorder2)
+        Me.Panel_AdvancedCondition.Controls.Add(Me.Heading_AdvancedCondition)
+        Me.Panel_AdvancedCondition.Controls.Add(Me.Label_AdvancedCondition)
+        Me.Panel_AdvancedCondition.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.Panel_AdvancedCondition.Location = New System.Drawing.Point(0, 0)
+        Me.Panel_AdvancedCondition.Name = Charting.StringTable2.GetText(179846)
+        Me.Panel_AdvancedCondition.Size = New System.Drawing.Size(706, 352)
+        Me.Panel_AdvancedCondition.TabIndex = 40
+        Me.Panel_AdvancedCondition.Visible = False
+        '
+        'PanelCurvedNC1
+        '
+        Me.PanelCurvedNC1.BackColor = System.Drawing.Color.Gainsboro
+        Me.PanelCurvedNC1.BorderColor = System.Drawing.Color.Gray
+        Me.PanelCurvedNC1.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.PanelCurvedNC1.Controls.Add(Me.Btn_gt)
+        Me.PanelCurvedNC1.Controls.Add(Me.Btn_eq)
+        Me.PanelCurvedNC1.Controls.Add(Me.Btn_lt)
+        Me.PanelCurvedNC1.Controls.Add(Me.Btn_gte)
+        Me.PanelCurvedNC1.Controls.Add(Me.Btn_pwr)
+        Me.PanelCurvedNC1.Controls.Add(Me.Btn_OR3)
+        Me.PanelCurvedNC1.Controls.Add(Me.Btn_function)
+        Me.PanelCurvedNC1.Controls.Add(Me.Btn_ne)
+        Me.PanelCurvedNC1.Controls.Add(Me.Btn_lte)
+        Me.PanelCurvedNC1.Controls.Add(Me.Btn_AND3)
+        Me.PanelCurvedNC1.Controls.Add(Me.Btn_OR2)
+        Me.PanelCurvedNC1.Controls.Add(Me.Btn_quotes)
+        Me.PanelCurvedNC1.Controls.Add(Me.Btn_parenth)
+        Me.PanelCurvedNC1.Controls.Add(Me.Btn_plus)
+        Me.PanelCurvedNC1.Controls.Add(Me.Btn_div)
+        Me.PanelCurvedNC1.Controls.Add(Me.Btn_mult)
+        Me.PanelCurvedNC1.Controls.Add(Me.Btn_AND2)
+        Me.PanelCurvedNC1.Controls.Add(Me.Btn_AND1)
+        Me.PanelCurvedNC1.Controls.Add(Me.Btn_OR1)
+        Me.PanelCurvedNC1.Controls.Add(Me.Btn_minus)
+        Me.PanelCurvedNC1.Curvature = 3
+        Me.PanelCurvedNC1.Location = New System.Drawing.Point(508, 115)
+        Me.PanelCurvedNC1.Margin = New System.Windows.Forms.Padding(3, 3, 3, 25)
+        Me.PanelCurvedNC1.Name = Charting.StringTable2.GetText(179893)
+        Me.PanelCurvedNC1.Size = New System.Drawing.Size(193, 230)
+        Me.PanelCurvedNC1.TabIndex = 47
+        '
+        'Btn_gt
+        '
+        Me.Btn_gt.Location = New System.Drawing.Point(41, 78)
+        Me.Btn_gt.Margin = New System.Windows.Forms.Padding(0)
+        Me.Btn_gt.Name = Charting.StringTable2.GetText(179922)
+        Me.Btn_gt.Size = New System.Drawing.Size(37, 37)
+        Me.Btn_gt.TabIndex = 11
+        Me.Btn_gt.Tag = Charting.StringTable2.GetText(179935)
+        Me.Btn_gt.Text = Charting.StringTable2.GetText(179942)
+        Me.ToolTipNC1.SetToolTip(Me.Btn_gt, Charting.StringTable2.GetText(179945))
+        Me.Btn_gt.UseVisualStyleBackColor = True
+        '
+        'Btn_eq
+        '
+        Me.Btn_eq.Location = New System.Drawing.Point(4, 4)
+        Me.Btn_eq.Margin = New System.Windows.Forms.Padding(0)
+        Me.Btn_eq.Name = Charting.StringTable2.GetText(179996)
+        Me.Btn_eq.Size = New System.Drawing.Size(37, 37)
+        Me.Btn_eq.TabIndex = 1
+        Me.Btn_eq.Tag = Charting.StringTable2.GetText(180009)
+        Me.Btn_eq.Text = Charting.StringTable2.GetText(180016)
+        Me.ToolTipNC1.SetToolTip(Me.Btn_eq, Charting.StringTable2.GetText(180019))
+        Me.Btn_eq.UseVisualStyleBackColor = True
+        '
+        'Btn_lt
+        '
+        Me.Btn_lt.Location = New System.Drawing.Point(4, 78)
+        Me.Btn_lt.Margin = New System.Windows.Forms.Padding(0)
+        Me.Btn_lt.Name = Charting.StringTable2.GetText(180038)
+        Me.Btn_lt.Size = New System.Drawing.Size(37, 37)
+        Me.Btn_lt.TabIndex = 10
+        Me.Btn_lt.Tag = Charting.StringTable2.GetText(180051)
+        Me.Btn_lt.Text = Charting.StringTable2.GetText(180058)
+        Me.ToolTipNC1.SetToolTip(Me.Btn_lt, Charting.StringTable2.GetText(178883))
+        Me.Btn_lt.UseVisualStyleBackColor = True
+        '
+        'Btn_gte
+        '
+        Me.Btn_gte.Location = New System.Drawing.Point(41, 41)
+        Me.Btn_gte.Margin = New System.Windows.Forms.Padding(0)
+        Me.Btn_gte.Name = Charting.StringTable2.GetText(180061)
+        Me.Btn_gte.Size = New System.Drawing.Size(37, 37)
+        Me.Btn_gte.TabIndex = 6
+        Me.Btn_gte.Tag = Charting.StringTable2.GetText(180076)
+        Me.Btn_gte.Text = Charting.StringTable2.GetText(180083)
+        Me.ToolTipNC1.SetToolTip(Me.Btn_gte, Charting.StringTable2.GetText(180086))
+        Me.Btn_gte.UseVisualStyleBackColor = True
+        '
+        'Btn_pwr
+        '
+        Me.Btn_pwr.Location = New System.Drawing.Point(152, 41)
+        Me.Btn_pwr.Margin = New System.Windows.Forms.Padding(0)
+        Me.Btn_pwr.Name = Charting.StringTable2.GetText(180161)
+        Me.Btn_pwr.Size = New System.Drawing.Size(37, 37)
+        Me.Btn_pwr.TabIndex = 9
+        Me.Btn_pwr.Tag = Charting.StringTable2.GetText(180176)
+        Me.Btn_pwr.Text = Charting.StringTable2.GetText(180183)
+        Me.ToolTipNC1.SetToolTip(Me.Btn_pwr, Charting.StringTable2.GetText(180186))
+        Me.Btn_pwr.UseVisualStyleBackColor = True
+        '
+        'Btn_OR3
+        '
+        Me.Btn_OR3.Location = New System.Drawing.Point(97, 189)
+        Me.Btn_OR3.Margin = New System.Windows.Forms.Padding(0)
+        Me.Btn_OR3.Name = Charting.StringTable2.GetText(180217)
+        Me.Btn_OR3.Size = New System.Drawing.Size(92, 37)
+        Me.Btn_OR3.TabIndex = 20
+        Me.Btn_OR3.Tag = Charting.StringTable2.GetText(180232)
+        Me.Btn_OR3.Text = Charting.StringTable2.GetText(180239)
+        Me.ToolTipNC1.SetToolTip(Me.Btn_OR3, Charting.StringTable2.GetText(180262))
+        Me.Btn_OR3.UseVisualStyleBackColor = True
+        '
+        'Btn_function
+        '
+        Me.Btn_function.Image = Charting.ImageResources.Data_Transformation
+        Me.Btn_function.Location = New System.Drawing.Point(152, 78)
+        Me.Btn_function.Margin = New System.Windows.Forms.Padding(0)
+        Me.Btn_function.Name = Charting.StringTable2.GetText(180416)
+        Me.Btn_function.Size = New System.Drawing.Size(37, 37)
+        Me.Btn_function.TabIndex = 14
+        Me.Btn_function.Tag = Charting.StringTable2.GetText(180441)
+        Me.ToolTipNC1.SetToolTip(Me.Btn_function, Charting.StringTable2.GetText(180448))
+        Me.Btn_function.UseVisualStyleBackColor = True
+        '
+        'Btn_ne
+        '
+        Me.Btn_ne.Location = New System.Drawing.Point(41, 4)
+        Me.Btn_ne.Margin = New System.Windows.Forms.Padding(0)
+        Me.Btn_ne.Name = Charting.StringTable2.GetText(180499)
+        Me.Btn_ne.Size = New System.Drawing.Size(37, 37)
+        Me.Btn_ne.TabIndex = 2
+        Me.Btn_ne.Tag = Charting.StringTable2.GetText(180512)
+        Me.Btn_ne.Text = Charting.StringTable2.GetText(180519)
+        Me.ToolTipNC1.SetToolTip(Me.Btn_ne, Charting.StringTable2.GetText(180522))
+        Me.Btn_ne.UseVisualStyleBackColor = True
+        '
+        'Btn_lte
+        '
+        Me.Btn_lte.Location = New System.Drawing.Point(4, 41)
+        Me.Btn_lte.Margin = New System.Windows.Forms.Padding(0)
+        Me.Btn_lte.Name = Charting.StringTable2.GetText(180547)
+        Me.Btn_lte.Size = New System.Drawing.Size(37, 37)
+        Me.Btn_lte.TabIndex = 5
+        Me.Btn_lte.Tag = Charting.StringTable2.GetText(180562)
+        Me.Btn_lte.Text = Charting.StringTable2.GetText(180569)
+        Me.ToolTipNC1.SetToolTip(Me.Btn_lte, Charting.StringTable2.GetText(180572))
+        Me.Btn_lte.UseVisualStyleBackColor = True
+        '
+        'Btn_AND3
+        '
+        Me.Btn_AND3.Location = New System.Drawing.Point(4, 189)
+        Me.Btn_AND3.Margin = New System.Windows.Forms.Padding(0)
+        Me.Btn_AND3.Name = Charting.StringTable2.GetText(180641)
+        Me.Btn_AND3.Size = New System.Drawing.Size(93, 37)
+        Me.Btn_AND3.TabIndex = 19
+        Me.Btn_AND3.Tag = Charting.StringTable2.GetText(180658)
+        Me.Btn_AND3.Text = Charting.StringTable2.GetText(180665)
+        Me.ToolTipNC1.SetToolTip(Me.Btn_AND3, Charting.StringTable2.GetText(180690))
+        Me.Btn_AND3.UseVisualStyleBackColor = True
+        '
+        'Btn_OR2
+        '
+        Me.Btn_OR2.Location = New System.Drawing.Point(97, 152)
+        Me.Btn_OR2.Margin = New System.Windows.Forms.Padding(0)
+        Me.Btn_OR2.Name = Charting.StringTable2.GetText(180846)
+        Me.Btn_OR2.Size = New System.Drawing.Size(92, 37)
+        Me.Btn_OR2.TabIndex = 18
+        Me.Btn_OR2.Tag = Charting.StringTable2.GetText(180861)
+        Me.Btn_OR2.Text = Charting.StringTable2.GetText(180868)
+        Me.ToolTipNC1.SetToolTip(Me.Btn_OR2, Charting.StringTable2.GetText(180881))
+        Me.Btn_OR2.UseVisualStyleBackColor = True
+        '
+        'Btn_quotes
+        '
+        Me.Btn_quotes.Location = New System.Drawing.Point(78, 78)
+        Me.Btn_quotes.Margin = New System.Windows.Forms.Padding(0)
+        Me.Btn_quotes.Name = Charting.StringTable2.GetText(180976)
+        Me.Btn_quotes.Size = New System.Drawing.Size(37, 37)
+        Me.Btn_quotes.TabIndex = 12
+        Me.Btn_quotes.Tag = Charting.StringTable2.GetText(180997)
+        Me.Btn_quotes.Text = Charting.StringTable2.GetText(181004)
+        Me.ToolTipNC1.SetToolTip(Me.Btn_quotes, Charting.StringTable2.GetText(181011))
+        Me.Btn_quotes.UseVisualStyleBackColor = True
+        '
+        'Btn_parenth
+        '
+        Me.Btn_parenth.Location = New System.Drawing.Point(115, 78)
+        Me.Btn_parenth.Margin = New System.Windows.Forms.Padding(0)
+        Me.Btn_parenth.Name = Charting.StringTable2.GetText(181098)
+        Me.Btn_parenth.Size = New System.Drawing.Size(37, 37)
+        Me.Btn_parenth.TabIndex = 13
+        Me.Btn_parenth.Tag = Charting.StringTable2.GetText(181121)
+        Me.Btn_parenth.Text = Charting.StringTable2.GetText(181128)
+        Me.ToolTipNC1.SetToolTip(Me.Btn_parenth, Charting.StringTable2.GetText(181135))
+        Me.Btn_parenth.UseVisualStyleBackColor = True
+        '
+        'Btn_plus
+        '
+        Me.Btn_plus.Location = New System.Drawing.Point(78, 4)
+        Me.Btn_plus.Margin = New System.Windows.Forms.Padding(0)
+        Me.Btn_plus.Name = Charting.StringTable2.GetText(181218)
+        Me.Btn_plus.Size = New System.Drawing.Size(74, 37)
+        Me.Btn_plus.TabIndex = 3
+        Me.Btn_plus.Tag = Charting.StringTable2.GetText(181235)
+        Me.Btn_plus.Text = Charting.StringTable2.GetText(181242)
+        Me.ToolTipNC1.SetToolTip(Me.Btn_plus, Charting.StringTable2.GetText(181245))
+        Me.Btn_plus.UseVisualStyleBackColor = True
+        '
+        'Btn_div
+        '
+        Me.Btn_div.Location = New System.Drawing.Point(115, 41)
+        Me.Btn_div.Margin = New System.Windows.Forms.Padding(0)
+        Me.Btn_div.Name = Charting.StringTable2.GetText(181254)
+        Me.Btn_div.Size = New System.Drawing.Size(37, 37)
+        Me.Btn_div.TabIndex = 8
+        Me.Btn_div.Tag = Charting.StringTable2.GetText(181269)
+        Me.Btn_div.Text = Charting.StringTable2.GetText(175667)
+        Me.ToolTipNC1.SetToolTip(Me.Btn_div, Charting.StringTable2.GetText(181276))
+        Me.Btn_div.UseVisualStyleBackColor = True
+        '
+        'Btn_mult
+        '
+        Me.Btn_mult.Location = New System.Drawing.Point(78, 41)
+        Me.Btn_mult.Margin = New System.Windows.Forms.Padding(0)
+        Me.Btn_mult.Name = Charting.StringTable2.GetText(181289)
+        Me.Btn_mult.Size = New System.Drawing.Size(37, 37)
+        Me.Btn_mult.TabIndex = 7
+        Me.Btn_mult.Tag = Charting.StringTable2.GetText(181306)
+        Me.Btn_mult.Text = Charting.StringTable2.GetText(181313)
+        Me.ToolTipNC1.SetToolTip(Me.Btn_mult, Charting.StringTable2.GetText(181316))
+        Me.Btn_mult.UseVisualStyleBackColor = True
+        '
+        'Btn_AND2
+        '
+        Me.Btn_AND2.Location = New System.Drawing.Point(4, 152)
+        Me.Btn_AND2.Margin = New System.Windows.Forms.Padding(0)
+        Me.Btn_AND2.Name = Charting.StringTable2.GetText(181333)
+        Me.Btn_AND2.Size = New System.Drawing.Size(93, 37)
+        Me.Btn_AND2.TabIndex = 17
+        Me.Btn_AND2.Tag = Charting.StringTable2.GetText(181350)
+        Me.Btn_AND2.Text = Charting.StringTable2.GetText(181357)
+        Me.ToolTipNC1.SetToolTip(Me.Btn_AND2, Charting.StringTable2.GetText(181372))
+        Me.Btn_AND2.UseVisualStyleBackColor = True
+        '
+        'Btn_AND1
+        '
+        Me.Btn_AND1.Location = New System.Drawing.Point(4, 115)
+        Me.Btn_AND1.Margin = New System.Windows.Forms.Padding(0)
+        Me.Btn_AND1.Name = Charting.StringTable2.GetText(181469)
+        Me.Btn_AND1.Size = New System.Drawing.Size(93, 37)
+        Me.Btn_AND1.TabIndex = 15
+        Me.Btn_AND1.Tag = Charting.StringTable2.GetText(181486)
+        Me.Btn_AND1.Text = Charting.StringTable2.GetText(181493)
+        Me.ToolTipNC1.SetToolTip(Me.Btn_AND1, Charting.StringTable2.GetText(181500))
+        Me.Btn_AND1.UseVisualStyleBackColor = True
+        '
+        'Btn_OR1
+        '
+        Me.Btn_OR1.Location = New System.Drawing.Point(97, 115)
+        Me.Btn_OR1.Margin = New System.Windows.Forms.Padding(0)
+        Me.Btn_OR1.Name = Charting.StringTable2.GetText(181569)
+        Me.Btn_OR1.Size = New System.Drawing.Size(92, 37)
+        Me.Btn_OR1.TabIndex = 16
+        Me.Btn_OR1.Tag = Charting.StringTable2.GetText(181584)
+        Me.Btn_OR1.Text = Charting.StringTable2.GetText(181591)
+        Me.ToolTipNC1.SetToolTip(Me.Btn_OR1, Charting.StringTable2.GetText(181596))
+        Me.Btn_OR1.UseVisualStyleBackColor = True
+        '
+        'Btn_minus
+        '
+        Me.Btn_minus.Location = New System.Drawing.Point(152, 4)
+        Me.Btn_minus.Margin = New System.Windows.Forms.Padding(0)
+        Me.Btn_minus.Name = Charting.StringTable2.GetText(181663)
+        Me.Btn_minus.Size = New System.Drawing.Size(37, 37)
+        Me.Btn_minus.TabIndex = 4
+        Me.Btn_minus.Tag = Charting.StringTable2.GetText(181682)
+        Me.Btn_minus.Text = Charting.StringTable2.GetText(171998)
+        Me.ToolTipNC1.SetToolTip(Me.Btn_minus, Charting.StringTable2.GetText(181689))
+        Me.Btn_minus.UseVisualStyleBackColor = True
+        '
+        'Btn_Reset
+        '
+        Me.Btn_Reset.Location = New System.Drawing.Point(631, 24)
+        Me.Btn_Reset.Margin = New System.Windows.Forms.Padding(5)
+        Me.Btn_Reset.Name = Charting.StringTable2.GetText(181700)
+        Me.Btn_Reset.Size = New System.Drawing.Size(71, 25)
+        Me.Btn_Reset.TabIndex = 44
+        Me.Btn_Reset.Tag = Charting.StringTable2.GetText(181719)
+        Me.Btn_Reset.Text = Charting.StringTable2.GetText(181726)
+        Me.Btn_Reset.UseVisualStyleBackColor = True
+        '
+        'Btn_Clear
+        '
+        Me.Btn_Clear.Location = New System.Drawing.Point(559, 24)
+        Me.Btn_Clear.Margin = New System.Windows.Forms.Padding(5)
+        Me.Btn_Clear.Name = Charting.StringTable2.GetText(181739)
+        Me.Btn_Clear.Size = New System.Drawing.Size(71, 25)
+        Me.Btn_Clear.TabIndex = 43
+        Me.Btn_Clear.Tag = Charting.StringTable2.GetText(181758)
+        Me.Btn_Clear.Text = Charting.StringTable2.GetText(181765)
+        Me.Btn_Clear.UseVisualStyleBackColor = True
+        '
+        'PanelCurvedNC3
+        '
+        Me.PanelCurvedNC3.BackColor = System.Drawing.Color.Gainsboro
+        Me.PanelCurvedNC3.BorderColor = System.Drawing.Color.Gray
+        Me.PanelCurvedNC3.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.PanelCurvedNC3.Controls.Add(Me.LabelNC4)
+        Me.PanelCurvedNC3.Controls.Add(Me.SpinBox_NumVarCols)
+        Me.PanelCurvedNC3.Controls.Add(Me.LabelNC2)
+        Me.PanelCurvedNC3.Controls.Add(Me.ListBox_Variables)
+        Me.PanelCurvedNC3.Controls.Add(Me.CB_Sorted)
+        Me.PanelCurvedNC3.Controls.Add(Me.LabelNC1)
+        Me.PanelCurvedNC3.Curvature = 3
+        Me.PanelCurvedNC3.Location = New System.Drawing.Point(5, 151)
+        Me.PanelCurvedNC3.Margin = New System.Windows.Forms.Padding(3, 3, 3, 25)
+        Me.PanelCurvedNC3.Name = Charting.StringTable2.GetText(181778)
+        Me.PanelCurvedNC3.Size = New System.Drawing.Size(493, 194)
+        Me.PanelCurvedNC3.TabIndex = 45
+        '
+        'LabelNC4
+        '
+        Me.LabelNC4.AutoSize = True
+        Me.LabelNC4.Location = New System.Drawing.Point(5, 162)
+        Me.LabelNC4.Name = Charting.StringTable2.GetText(2607)
+        Me.LabelNC4.Size = New System.Drawing.Size(143, 16)
+        Me.LabelNC4.TabIndex = 44
+        Me.LabelNC4.Text = Charting.StringTable2.GetText(181807)
+        '
+        'SpinBox_NumVarCols
+        '
+        Me.SpinBox_NumVarCols.Location = New System.Drawing.Point(154, 160)
+        Me.SpinBox_NumVarCols.Maximum = New Decimal(New Integer() {10, 0, 0, 0})
+        Me.SpinBox_NumVarCols.Minimum = New Decimal(New Integer() {1, 0, 0, 0})
+        Me.SpinBox_NumVarCols.Name = Charting.StringTable2.GetText(181854)
+        Me.SpinBox_NumVarCols.Size = New System.Drawing.Size(46, 24)
+        Me.SpinBox_NumVarCols.TabIndex = 2
+        Me.SpinBox_NumVarCols.Tag = Charting.StringTable2.GetText(178437)
+        Me.SpinBox_NumVarCols.Value = New Decimal(New Integer() {5, 0, 0, 0})
+        '
+        'LabelNC2
+        '
+        Me.LabelNC2.AutoSize = True
+        Me.LabelNC2.Location = New System.Drawing.Point(5, 5)
+        Me.LabelNC2.Margin = New System.Windows.Forms.Padding(5)
+        Me.LabelNC2.Name = Charting.StringTable2.GetText(464)
+        Me.LabelNC2.Size = New System.Drawing.Size(62, 16)
+        Me.LabelNC2.TabIndex = 8
+        Me.LabelNC2.Text = Charting.StringTable2.GetText(121240)
+        '
+        'ListBox_Variables
+        '
+        Me.ListBox_Variables.BackColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(229, Byte), Integer))
+        Me.ListBox_Variables.FormattingEnabled = True
+        Me.ListBox_Variables.ItemHeight = 16
+        Me.ListBox_Variables.Location = New System.Drawing.Point(8, 25)
+        Me.ListBox_Variables.Margin = New System.Windows.Forms.Padding(5)
+        Me.ListBox_Variables.Name = Charting.StringTable2.GetText(181891)
+        Me.ListBox_Variables.ScrollAlwaysVisible = True
+        Me.ListBox_Variables.Size = New System.Drawing.Size(477, 132)
+        Me.ListBox_Variables.TabIndex = 1
+        Me.ListBox_Variables.Tag = Charting.StringTable2.GetText(181926)
+        '
+        'CB_Sorted
+        '
+        Me.CB_Sorted.AutoSize = True
+        Me.CB_Sorted.Location = New System.Drawing.Point(437, 161)
+        Me.CB_Sorted.Name = Charting.StringTable2.GetText(181933)
+        Me.CB_Sorted.Size = New System.Drawing.Size(54, 20)
+        Me.CB_Sorted.TabIndex = 3
+        Me.CB_Sorted.Tag = Charting.StringTable2.GetText(181952)
+        Me.CB_Sorted.Text = Charting.StringTable2.GetText(181959)
+        Me.CB_Sorted.UseVisualStyleBackColor = True
+        '
+        'LabelNC1
+        '
+        Me.LabelNC1.AutoSize = True
+        Me.LabelNC1.Location = New System.Drawing.Point(310, 162)
+        Me.LabelNC1.Margin = New System.Windows.Forms.Padding(5)
+        Me.LabelNC1.Name = Charting.StringTable2.GetText(500)
+        Me.LabelNC1.Size = New System.Drawing.Size(115, 16)
+        Me.LabelNC1.TabIndex = 43
+        Me.LabelNC1.Text = Charting.StringTable2.GetText(181968)
+        '
+        'Btn_InsertVariable
+        '
+        Me.Btn_InsertVariable.Image = Charting.ImageResources.Arrow_Up
+        Me.Btn_InsertVariable.Location = New System.Drawing.Point(233, 109)
+        Me.Btn_InsertVariable.Margin = New System.Windows.Forms.Padding(5)
+        Me.Btn_InsertVariable.Name = Charting.StringTable2.GetText(182001)
+        Me.Btn_InsertVariable.Size = New System.Drawing.Size(36, 36)
+        Me.Btn_InsertVariable.TabIndex = 46
+        Me.Btn_InsertVariable.Tag = Charting.StringTable2.GetText(182038)
+        Me.Btn_InsertVariable.UseVisualStyleBackColor = True
+        '
+        'PanelBlueBorder2
+        '
+        Me.PanelBlueBorder2.Controls.Add(Me.TextBox_AdvancedFilter)
+        Me.PanelBlueBorder2.Dock = System.Windows.Forms.DockStyle.None
+        Me.PanelBlueBorder2.Location = New System.Drawing.Point(5, 51)
+        Me.PanelBlueBorder2.Margin = New System.Windows.Forms.Padding(5)
+        Me.PanelBlueBorder2.Name = Charting.StringTable2.GetText(7021)
+        Me.PanelBlueBorder2.Padding = New System.Windows.Forms.Padding(1)
+        Me.PanelBlueBorder2.Size = New System.Drawing.Size(696, 53)
+        Me.PanelBlueBorder2.TabIndex = 41
+        '
+        'TextBox_AdvancedFilter
+        '
+        Me.TextBox_AdvancedFilter.BorderStyle = System.Windows.Forms.BorderStyle.None
+        Me.TextBox_AdvancedFilter.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TextBox_AdvancedFilter.Font = New System.Drawing.Font(Charting.StringTable2.GetText(261), 8.0!)
+        Me.TextBox_AdvancedFilter.HideSelection = False
+        Me.TextBox_AdvancedFilter.Location = New System.Drawing.Point(1, 1)
+        Me.TextBox_AdvancedFilter.Margin = New System.Windows.Forms.Padding(5)
+        Me.TextBox_AdvancedFilter.Name = Charting.StringTable2.GetText(182045)
+        Me.TextBox_AdvancedFilter.ScrollBars = System.Windows.Forms.RichTextBoxScrollBars.Vertical
+        Me.TextBox_AdvancedFilter.Size = New System.Drawing.Size(694, 51)
+        Me.TextBox_AdvancedFilter.TabIndex = 42
+        Me.TextBox_AdvancedFilter.Tag = Charting.StringTable2.GetText(182090)
+        Me.TextBox_AdvancedFilter.Text = ""
+        '
+        'Heading_AdvancedCondition
+        '
+        Me.Heading_AdvancedCondition.Dock = System.Windows.Forms.DockStyle.Top
+        Me.Heading_AdvancedCondition.LabelText = Charting.StringTable2.GetText(182097)
+        Me.Heading_AdvancedCondition.Location = New System.Drawing.Point(0, 0)
+        Me.Heading_AdvancedCondition.Name = Charting.StringTable2.GetText(182134)
+        Me.Heading_AdvancedCondition.Size = New System.Drawing.Size(706, 21)
+        Me.Heading_AdvancedCondition.TabIndex = 168
+        '
+        'Label_AdvancedCondition
+        '
+        Me.Label_AdvancedCondition.AutoSize = True
+        Me.Label_AdvancedCondition.Location = New System.Drawing.Point(2, 31)
+        Me.Label_AdvancedCondition.Margin = New System.Windows.Forms.Padding(5)
+        Me.Label_AdvancedCondition.Name = Charting.StringTable2.GetText(182185)
+        Me.Label_AdvancedCondition.Size = New System.Drawing.Size(291, 16)
+        Me.Label_AdvancedCondition.TabIndex = 8
+        Me.Label_AdvancedCondition.Text = Charting.StringTable2.GetText(182232)
         '
         'TabPage4
         '
-        Me.TabPage4.Controls.Add(Me.PanelPage4)
+        Me.TabPage4.Controls.Add(Me.Panel_NoConditions)
         Me.TabPage4.Location = New System.Drawing.Point(4, 25)
         Me.TabPage4.Name = Charting.StringTable2.GetText(24252)
         Me.TabPage4.Size = New System.Drawing.Size(706, 352)
@@ -992,439 +992,440 @@ Partial Public NotInheritable Class FilterEditFrmNew
         Me.TabPage4.Text = Charting.StringTable2.GetText(182329)
         Me.TabPage4.UseVisualStyleBackColor = True
         '
-        'PanelPage4
-        '
-        Me.PanelPage4.Controls.Add(Me.LabelPage4)
-        Me.PanelPage4.Controls.Add(Me.ButtonPage4C)
-        Me.PanelPage4.Controls.Add(Me.ButtonPage4A)
-        Me.PanelPage4.Controls.Add(Me.ButtonPage4B)
-        Me.PanelPage4.Controls.Add(Me.ButtonPage4D)
-        Me.PanelPage4.Controls.Add(Me.LabelStatus1)
-        Me.PanelPage4.Controls.Add(Me.LabelStatus5)
-        Me.PanelPage4.Controls.Add(Me.LabelStatus3)
-        Me.PanelPage4.Controls.Add(Me.LabelStatus2)
-        Me.PanelPage4.Controls.Add(Me.HeadingPage4)
-        Me.PanelPage4.Controls.Add(Me.LabelWarning)
-        Me.PanelPage4.Controls.Add(Me.LabelStatus4)
-        Me.PanelPage4.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.PanelPage4.Location = New System.Drawing.Point(0, 0)
-        Me.PanelPage4.Name = Charting.StringTable2.GetText(182354)
-        Me.PanelPage4.Size = New System.Drawing.Size(706, 352)
-        Me.PanelPage4.TabIndex = 50
-        '
-        'LabelPage4
-        '
-        Me.LabelPage4.AutoSize = True
-        Me.LabelPage4.Location = New System.Drawing.Point(8, 72)
-        Me.LabelPage4.Name = Charting.StringTable2.GetText(23007)
-        Me.LabelPage4.Size = New System.Drawing.Size(162, 16)
-        Me.LabelPage4.TabIndex = 176
-        Me.LabelPage4.Text = Charting.StringTable2.GetText(182391)
-        '
-        'ButtonPage4C
-        '
-        Me.ButtonPage4C.Location = New System.Drawing.Point(231, 193)
-        Me.ButtonPage4C.Name = Charting.StringTable2.GetText(182444)
-        Me.ButtonPage4C.Size = New System.Drawing.Size(244, 35)
-        Me.ButtonPage4C.TabIndex = 3
-        Me.ButtonPage4C.Tag = Charting.StringTable2.GetText(182495)
-        Me.ButtonPage4C.Text = Charting.StringTable2.GetText(182502)
-        Me.ButtonPage4C.UseVisualStyleBackColor = True
-        '
-        'ButtonPage4A
-        '
-        Me.ButtonPage4A.Location = New System.Drawing.Point(231, 101)
-        Me.ButtonPage4A.Name = Charting.StringTable2.GetText(182561)
-        Me.ButtonPage4A.Size = New System.Drawing.Size(244, 35)
-        Me.ButtonPage4A.TabIndex = 1
-        Me.ButtonPage4A.Tag = Charting.StringTable2.GetText(182604)
-        Me.ButtonPage4A.Text = Charting.StringTable2.GetText(182611)
-        Me.ButtonPage4A.UseVisualStyleBackColor = True
-        '
-        'ButtonPage4B
-        '
-        Me.ButtonPage4B.Location = New System.Drawing.Point(231, 147)
-        Me.ButtonPage4B.Name = Charting.StringTable2.GetText(182662)
-        Me.ButtonPage4B.Size = New System.Drawing.Size(244, 35)
-        Me.ButtonPage4B.TabIndex = 2
-        Me.ButtonPage4B.Tag = Charting.StringTable2.GetText(182707)
-        Me.ButtonPage4B.Text = Charting.StringTable2.GetText(182714)
-        Me.ButtonPage4B.UseVisualStyleBackColor = True
-        '
-        'ButtonPage4D
-        '
-        Me.ButtonPage4D.Location = New System.Drawing.Point(231, 258)
-        Me.ButtonPage4D.Name = Charting.StringTable2.GetText(182767)
-        Me.ButtonPage4D.Size = New System.Drawing.Size(244, 35)
-        Me.ButtonPage4D.TabIndex = 4
-        Me.ButtonPage4D.Tag = Charting.StringTable2.GetText(182800)
-        Me.ButtonPage4D.Text = Charting.StringTable2.GetText(182807)
-        Me.ButtonPage4D.UseVisualStyleBackColor = True
-        '
-        'LabelStatus1
-        '
-        Me.LabelStatus1.AutoSize = True
-        Me.LabelStatus1.Location = New System.Drawing.Point(8, 317)
-        Me.LabelStatus1.Name = Charting.StringTable2.GetText(38484)
-        Me.LabelStatus1.Size = New System.Drawing.Size(160, 16)
-        Me.LabelStatus1.TabIndex = 173
-        Me.LabelStatus1.Text = Charting.StringTable2.GetText(182870)
-        Me.LabelStatus1.Visible = False
-        '
-        'LabelStatus5
-        '
-        Me.LabelStatus5.AutoSize = True
-        Me.LabelStatus5.Font = New System.Drawing.Font(Charting.StringTable2.GetText(261), 7.6!, System.Drawing.FontStyle.Bold)
-        Me.LabelStatus5.Location = New System.Drawing.Point(466, 317)
-        Me.LabelStatus5.Name = Charting.StringTable2.GetText(19290)
-        Me.LabelStatus5.Size = New System.Drawing.Size(172, 16)
-        Me.LabelStatus5.TabIndex = 172
-        Me.LabelStatus5.Text = Charting.StringTable2.GetText(182925)
-        Me.LabelStatus5.Visible = False
-        '
-        'LabelStatus3
-        '
-        Me.LabelStatus3.AutoSize = True
-        Me.LabelStatus3.Font = New System.Drawing.Font(Charting.StringTable2.GetText(261), 7.6!, System.Drawing.FontStyle.Bold)
-        Me.LabelStatus3.Location = New System.Drawing.Point(298, 317)
-        Me.LabelStatus3.Name = Charting.StringTable2.GetText(2464)
-        Me.LabelStatus3.Size = New System.Drawing.Size(148, 16)
-        Me.LabelStatus3.TabIndex = 171
-        Me.LabelStatus3.Text = Charting.StringTable2.GetText(182972)
-        Me.LabelStatus3.Visible = False
-        '
-        'LabelStatus2
-        '
-        Me.LabelStatus2.AutoSize = True
-        Me.LabelStatus2.Font = New System.Drawing.Font(Charting.StringTable2.GetText(261), 7.6!, System.Drawing.FontStyle.Bold)
-        Me.LabelStatus2.Location = New System.Drawing.Point(168, 317)
-        Me.LabelStatus2.Name = Charting.StringTable2.GetText(2530)
-        Me.LabelStatus2.Size = New System.Drawing.Size(130, 16)
-        Me.LabelStatus2.TabIndex = 170
-        Me.LabelStatus2.Text = Charting.StringTable2.GetText(183013)
-        Me.LabelStatus2.Visible = False
-        '
-        'HeadingPage4
-        '
-        Me.HeadingPage4.Dock = System.Windows.Forms.DockStyle.Top
-        Me.HeadingPage4.LabelText = Charting.StringTable2.GetText(183052)
-        Me.HeadingPage4.Location = New System.Drawing.Point(0, 0)
-        Me.HeadingPage4.Name = Charting.StringTable2.GetText(183093)
-        Me.HeadingPage4.Size = New System.Drawing.Size(706, 21)
-        Me.HeadingPage4.TabIndex = 169
-        '
-        'LabelWarning
-        '
-        Me.LabelWarning.AutoSize = True
-        Me.LabelWarning.Font = New System.Drawing.Font(Charting.StringTable2.GetText(261), 9.0!, System.Drawing.FontStyle.Bold)
-        Me.LabelWarning.ForeColor = System.Drawing.Color.Red
-        Me.LabelWarning.Location = New System.Drawing.Point(8, 38)
-        Me.LabelWarning.Name = Charting.StringTable2.GetText(5419)
-        Me.LabelWarning.Size = New System.Drawing.Size(409, 18)
-        Me.LabelWarning.TabIndex = 0
-        Me.LabelWarning.Text = Charting.StringTable2.GetText(183134)
-        '
-        'LabelStatus4
-        '
-        Me.LabelStatus4.AutoSize = True
-        Me.LabelStatus4.Location = New System.Drawing.Point(446, 317)
-        Me.LabelStatus4.Name = Charting.StringTable2.GetText(37149)
-        Me.LabelStatus4.Size = New System.Drawing.Size(20, 16)
-        Me.LabelStatus4.TabIndex = 175
-        Me.LabelStatus4.Text = Charting.StringTable2.GetText(183249)
-        Me.LabelStatus4.Visible = False
-        '
-        'LabelFilters
-        '
-        Me.LabelFilters.AutoSize = True
-        Me.LabelFilters.Location = New System.Drawing.Point(7, 109)
-        Me.LabelFilters.Name = Charting.StringTable2.GetText(2550)
-        Me.LabelFilters.Size = New System.Drawing.Size(105, 16)
-        Me.LabelFilters.TabIndex = 40
-        Me.LabelFilters.Text = Charting.StringTable2.GetText(183254)
-        '
-        'ButtonFilter3
-        '
-        Me.ButtonFilter3.Location = New System.Drawing.Point(546, 209)
-        Me.ButtonFilter3.Name = Charting.StringTable2.GetText(183291)
-        Me.ButtonFilter3.Size = New System.Drawing.Size(178, 35)
-        Me.ButtonFilter3.TabIndex = 13
-        Me.ButtonFilter3.Tag = Charting.StringTable2.GetText(182495)
-        Me.ButtonFilter3.Text = Charting.StringTable2.GetText(183340)
-        Me.ButtonFilter3.UseVisualStyleBackColor = True
-        '
-        'LabelTitle
-        '
-        Me.LabelTitle.AutoSize = True
-        Me.LabelTitle.Font = New System.Drawing.Font(Charting.StringTable2.GetText(261), 10.0!, System.Drawing.FontStyle.Bold)
-        Me.LabelTitle.ForeColor = System.Drawing.Color.DarkBlue
-        Me.LabelTitle.Location = New System.Drawing.Point(6, 10)
-        Me.LabelTitle.Name = Charting.StringTable2.GetText(183387)
-        Me.LabelTitle.Size = New System.Drawing.Size(99, 21)
-        Me.LabelTitle.TabIndex = 151
-        Me.LabelTitle.Text = Charting.StringTable2.GetText(183426)
-        '
-        'RadioFilterB
-        '
-        Me.RadioFilterB.AutoSize = True
-        Me.RadioFilterB.Location = New System.Drawing.Point(159, 73)
-        Me.RadioFilterB.Name = Charting.StringTable2.GetText(183449)
-        Me.RadioFilterB.Size = New System.Drawing.Size(330, 20)
-        Me.RadioFilterB.TabIndex = 1
-        Me.RadioFilterB.Tag = Charting.StringTable2.GetText(183462)
-        Me.RadioFilterB.Text = Charting.StringTable2.GetText(183469)
-        Me.RadioFilterB.UseVisualStyleBackColor = True
-        '
-        'ListFilters
-        '
-        Me.ListFilters.BackColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(229, Byte), Integer))
-        Me.ListFilters.FormattingEnabled = True
-        Me.ListFilters.ItemHeight = 16
-        Me.ListFilters.Location = New System.Drawing.Point(10, 128)
-        Me.ListFilters.Margin = New System.Windows.Forms.Padding(3, 3, 3, 15)
-        Me.ListFilters.Name = Charting.StringTable2.GetText(183580)
-        Me.ListFilters.ScrollAlwaysVisible = True
-        Me.ListFilters.Size = New System.Drawing.Size(530, 164)
-        Me.ListFilters.TabIndex = 10
-        Me.ListFilters.Tag = Charting.StringTable2.GetText(183629)
-        '
-        'RadioFilterA
-        '
-        Me.RadioFilterA.AutoSize = True
-        Me.RadioFilterA.Checked = True
-        Me.RadioFilterA.Location = New System.Drawing.Point(159, 47)
-        Me.RadioFilterA.Name = Charting.StringTable2.GetText(183636)
-        Me.RadioFilterA.Size = New System.Drawing.Size(252, 20)
-        Me.RadioFilterA.TabIndex = 0
-        Me.RadioFilterA.TabStop = True
-        Me.RadioFilterA.Tag = Charting.StringTable2.GetText(183462)
-        Me.RadioFilterA.Text = Charting.StringTable2.GetText(183649)
-        Me.RadioFilterA.UseVisualStyleBackColor = True
-        '
-        'ButtonFilter4
-        '
-        Me.ButtonFilter4.Location = New System.Drawing.Point(546, 258)
-        Me.ButtonFilter4.Margin = New System.Windows.Forms.Padding(3, 3, 0, 3)
-        Me.ButtonFilter4.Name = Charting.StringTable2.GetText(183730)
-        Me.ButtonFilter4.Size = New System.Drawing.Size(178, 35)
-        Me.ButtonFilter4.TabIndex = 14
-        Me.ButtonFilter4.Tag = Charting.StringTable2.GetText(183769)
-        Me.ButtonFilter4.Text = Charting.StringTable2.GetText(183776)
-        Me.ButtonFilter4.UseVisualStyleBackColor = True
-        '
-        'LabelFilterMode
-        '
-        Me.LabelFilterMode.AutoSize = True
-        Me.LabelFilterMode.Location = New System.Drawing.Point(7, 49)
-        Me.LabelFilterMode.Name = Charting.StringTable2.GetText(1565)
-        Me.LabelFilterMode.Size = New System.Drawing.Size(135, 16)
-        Me.LabelFilterMode.TabIndex = 2
-        Me.LabelFilterMode.Text = Charting.StringTable2.GetText(183791)
-        '
-        'ButtonFilter1
-        '
-        Me.ButtonFilter1.Location = New System.Drawing.Point(546, 127)
-        Me.ButtonFilter1.Name = Charting.StringTable2.GetText(183836)
-        Me.ButtonFilter1.Size = New System.Drawing.Size(178, 35)
-        Me.ButtonFilter1.TabIndex = 11
-        Me.ButtonFilter1.Tag = Charting.StringTable2.GetText(182604)
-        Me.ButtonFilter1.Text = Charting.StringTable2.GetText(183877)
-        Me.ButtonFilter1.UseVisualStyleBackColor = True
-        '
-        'ButtonFilter2
-        '
-        Me.ButtonFilter2.Location = New System.Drawing.Point(546, 168)
-        Me.ButtonFilter2.Name = Charting.StringTable2.GetText(183916)
-        Me.ButtonFilter2.Size = New System.Drawing.Size(178, 35)
-        Me.ButtonFilter2.TabIndex = 12
-        Me.ButtonFilter2.Tag = Charting.StringTable2.GetText(182707)
-        Me.ButtonFilter2.Text = Charting.StringTable2.GetText(183959)
-        Me.ButtonFilter2.UseVisualStyleBackColor = True
-        '
-        'PanelBorderRight
-        '
-        Me.PanelBorderRight.Controls.Add(Me.PanelHelp)
-        Me.PanelBorderRight.Location = New System.Drawing.Point(0, 0)
-        Me.PanelBorderRight.Name = Charting.StringTable2.GetText(43652)
-        Me.PanelBorderRight.Padding = New System.Windows.Forms.Padding(1)
-        Me.PanelBorderRight.Size = New System.Drawing.Size(271, 668)
-        Me.PanelBorderRight.TabIndex = 3
-        '
-        'PanelHelp
-        '
-        Me.PanelHelp.BackColor = System.Drawing.Color.FromArgb(CType(CType(251, Byte), Integer), CType(CType(251, Byte), Integer), CType(CType(251, Byte), Integer))
-        Me.PanelHelp.Controls.Add(Me.RichTextHelp)
-        Me.PanelHelp.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.PanelHelp.Location = New System.Drawing.Point(1, 1)
-        Me.PanelHelp.Name = Charting.StringTable2.GetText(19905)
-        Me.PanelHelp.Padding = New System.Windows.Forms.Padding(5)
-        Me.PanelHelp.Size = New System.Drawing.Size(269, 666)
-        Me.PanelHelp.TabIndex = 4
-        '
-        'RichTextHelp
-        '
-        Me.RichTextHelp.BackColor = System.Drawing.Color.FromArgb(CType(CType(251, Byte), Integer), CType(CType(251, Byte), Integer), CType(CType(251, Byte), Integer))
-        Me.RichTextHelp.BorderStyle = System.Windows.Forms.BorderStyle.None
-        Me.RichTextHelp.DetectUrls = False
-        Me.RichTextHelp.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.RichTextHelp.Location = New System.Drawing.Point(5, 5)
-        Me.RichTextHelp.Name = Charting.StringTable2.GetText(43706)
-        Me.RichTextHelp.ReadOnly = True
-        Me.RichTextHelp.ScrollBars = System.Windows.Forms.RichTextBoxScrollBars.Vertical
-        Me.RichTextHelp.Size = New System.Drawing.Size(259, 656)
-        Me.RichTextHelp.TabIndex = 0
-        Me.RichTextHelp.TabStop = False
-        Me.RichTextHelp.Text = ""
-        '
-        'PanelMenu
-        '
-        Me.PanelMenu.BackColor = System.Drawing.Color.FromArgb(CType(CType(247, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(247, Byte), Integer))
-        Me.PanelMenu.Controls.Add(Me.PanelMenuButtons)
-        Me.PanelMenu.Controls.Add(Me.MenuStripMain)
-        Me.PanelMenu.Dock = System.Windows.Forms.DockStyle.Top
-        Me.PanelMenu.Location = New System.Drawing.Point(5, 0)
-        Me.PanelMenu.Name = Charting.StringTable2.GetText(44185)
-        Me.PanelMenu.Size = New System.Drawing.Size(1011, 28)
-        Me.PanelMenu.TabIndex = 506
-        '
-        'PanelMenuButtons
-        '
-        Me.PanelMenuButtons.AutoSize = True
-        Me.PanelMenuButtons.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
-        Me.PanelMenuButtons.Controls.Add(Me.ButtonVideo)
-        Me.PanelMenuButtons.Controls.Add(Me.ButtonHelp)
-        Me.PanelMenuButtons.Dock = System.Windows.Forms.DockStyle.Right
-        Me.PanelMenuButtons.Location = New System.Drawing.Point(959, 0)
-        Me.PanelMenuButtons.Name = Charting.StringTable2.GetText(45041)
-        Me.PanelMenuButtons.Padding = New System.Windows.Forms.Padding(0, 1, 0, 1)
-        Me.PanelMenuButtons.Size = New System.Drawing.Size(52, 28)
-        Me.PanelMenuButtons.TabIndex = 504
-        '
-        'ButtonVideo
-        '
-        Me.ButtonVideo.BackColor = System.Drawing.Color.Transparent
-        Me.ButtonVideo.Dock = System.Windows.Forms.DockStyle.Right
-        Me.ButtonVideo.FlatAppearance.BorderColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
-        Me.ButtonVideo.FlatAppearance.BorderSize = 0
-        Me.ButtonVideo.FlatAppearance.MouseDownBackColor = System.Drawing.Color.Transparent
-        Me.ButtonVideo.FlatAppearance.MouseOverBackColor = System.Drawing.Color.Transparent
-        Me.ButtonVideo.FlatStyle = System.Windows.Forms.FlatStyle.Flat
-        Me.ButtonVideo.Font = New System.Drawing.Font(Charting.StringTable2.GetText(261), 6.2!)
-        Me.ButtonVideo.ForeColor = System.Drawing.Color.FromArgb(CType(CType(48, Byte), Integer), CType(CType(82, Byte), Integer), CType(CType(124, Byte), Integer))
-        Me.ButtonVideo.Image = Charting.ImageResources.Video_Small
-        Me.ButtonVideo.Location = New System.Drawing.Point(0, 1)
-        Me.ButtonVideo.Name = Charting.StringTable2.GetText(171021)
-        Me.ButtonVideo.Size = New System.Drawing.Size(26, 26)
-        Me.ButtonVideo.TabIndex = 1
-        Me.ButtonVideo.Tag = ""
-        Me.ButtonVideo.UseVisualStyleBackColor = True
-        '
-        'ButtonHelp
-        '
-        Me.ButtonHelp.BackColor = System.Drawing.Color.Transparent
-        Me.ButtonHelp.Dock = System.Windows.Forms.DockStyle.Right
-        Me.ButtonHelp.FlatAppearance.BorderColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
-        Me.ButtonHelp.FlatAppearance.BorderSize = 0
-        Me.ButtonHelp.FlatAppearance.MouseDownBackColor = System.Drawing.Color.Transparent
-        Me.ButtonHelp.FlatAppearance.MouseOverBackColor = System.Drawing.Color.Transparent
-        Me.ButtonHelp.FlatStyle = System.Windows.Forms.FlatStyle.Flat
-        Me.ButtonHelp.Image = Charting.ImageResources.Help_Small
-        Me.ButtonHelp.Location = New System.Drawing.Point(26, 1)
-        Me.ButtonHelp.Name = Charting.StringTable2.GetText(45062)
-        Me.ButtonHelp.Size = New System.Drawing.Size(26, 26)
-        Me.ButtonHelp.TabIndex = 2
-        Me.ToolTip1.SetToolTip(Me.ButtonHelp, Charting.StringTable2.GetText(184000))
-        Me.ButtonHelp.UseVisualStyleBackColor = True
-        '
-        'MenuStripMain
-        '
-        Me.MenuStripMain.BackColor = System.Drawing.Color.FromArgb(CType(CType(247, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(247, Byte), Integer))
-        Me.MenuStripMain.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.MenuStripMain.Font = New System.Drawing.Font(Charting.StringTable2.GetText(2164), 9.0!)
-        Me.MenuStripMain.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MenuFile, Me.MenuHelp})
-        Me.MenuStripMain.Location = New System.Drawing.Point(0, 0)
-        Me.MenuStripMain.Name = Charting.StringTable2.GetText(44206)
-        Me.MenuStripMain.Padding = New System.Windows.Forms.Padding(5, 2, 0, 2)
-        Me.MenuStripMain.Size = New System.Drawing.Size(1011, 28)
-        Me.MenuStripMain.TabIndex = 0
-        Me.MenuStripMain.Text = Charting.StringTable2.GetText(44206)
-        '
-        'MenuFile
-        '
-        Me.MenuFile.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
-        Me.MenuFile.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MenuFileOpen, Me.MenuFileSave})
-        Me.MenuFile.Name = Charting.StringTable2.GetText(44227)
-        Me.MenuFile.Size = New System.Drawing.Size(43, 24)
-        Me.MenuFile.Text = Charting.StringTable2.GetText(44246)
-        '
-        'MenuFileOpen
-        '
-        Me.MenuFileOpen.Image = Charting.ImageResources.File_Open
-        Me.MenuFileOpen.Name = Charting.StringTable2.GetText(44346)
-        Me.MenuFileOpen.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.O), System.Windows.Forms.Keys)
-        Me.MenuFileOpen.Size = New System.Drawing.Size(326, 22)
-        Me.MenuFileOpen.Text = Charting.StringTable2.GetText(184009)
-        '
-        'MenuFileSave
-        '
-        Me.MenuFileSave.Image = Charting.ImageResources.File_Save
-        Me.MenuFileSave.Name = Charting.StringTable2.GetText(44456)
-        Me.MenuFileSave.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.S), System.Windows.Forms.Keys)
-        Me.MenuFileSave.Size = New System.Drawing.Size(326, 22)
-        Me.MenuFileSave.Text = Charting.StringTable2.GetText(184074)
-        '
-        'MenuHelp
-        '
-        Me.MenuHelp.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.MenuHelpTopics, Me.MenuHelpVideo})
-        Me.MenuHelp.Name = Charting.StringTable2.GetText(44815)
-        Me.MenuHelp.Size = New System.Drawing.Size(49, 24)
-        Me.MenuHelp.Text = Charting.StringTable2.GetText(44834)
-        '
-        'MenuHelpTopics
-        '
-        Me.MenuHelpTopics.Image = Charting.ImageResources.Help_Small
-        Me.MenuHelpTopics.Name = Charting.StringTable2.GetText(184119)
-        Me.MenuHelpTopics.ShortcutKeys = System.Windows.Forms.Keys.F1
-        Me.MenuHelpTopics.Size = New System.Drawing.Size(175, 22)
-        Me.MenuHelpTopics.Text = Charting.StringTable2.GetText(184152)
-        '
-        'MenuHelpVideo
-        '
-        Me.MenuHelpVideo.Image = Charting.ImageResources.Video_Small
-        Me.MenuHelpVideo.Name = Charting.StringTable2.GetText(184177)
-        Me.MenuHelpVideo.Size = New System.Drawing.Size(175, 22)
-        Me.MenuHelpVideo.Text = Charting.StringTable2.GetText(184208)
-        '
-        'PanelBottom
-        '
-        Me.PanelBottom.Controls.Add(Me.ButtonCancel)
-        Me.PanelBottom.Controls.Add(Me.ButtonOk)
-        Me.PanelBottom.Dock = System.Windows.Forms.DockStyle.Bottom
-        Me.PanelBottom.Location = New System.Drawing.Point(5, 696)
-        Me.PanelBottom.Name = Charting.StringTable2.GetText(172253)
-        Me.PanelBottom.Size = New System.Drawing.Size(1011, 45)
-        Me.PanelBottom.TabIndex = 123
-        '
-        'ButtonCancel
-        '
-        Me.ButtonCancel.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ButtonCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
-        Me.ButtonCancel.Location = New System.Drawing.Point(911, 5)
-        Me.ButtonCancel.Name = Charting.StringTable2.GetText(44115)
-        Me.ButtonCancel.Size = New System.Drawing.Size(100, 35)
-        Me.ButtonCancel.TabIndex = 121
-        Me.ButtonCancel.Text = Charting.StringTable2.GetText(44143)
-        Me.ButtonCancel.UseVisualStyleBackColor = True
-        '
-        'ButtonOk
-        '
-        Me.ButtonOk.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ButtonOk.Location = New System.Drawing.Point(806, 5)
-        Me.ButtonOk.Name = Charting.StringTable2.GetText(44158)
-        Me.ButtonOk.Size = New System.Drawing.Size(100, 35)
-        Me.ButtonOk.TabIndex = 120
-        Me.ButtonOk.Text = Charting.StringTable2.GetText(44178)
-        Me.ButtonOk.UseVisualStyleBackColor = True
+        'Panel_NoConditions
+        '
+        Me.Panel_NoConditions.Controls.Add(Me.LabelNC5)
+        Me.Panel_NoConditions.Controls.Add(Me.Btn_NewAdvancedCondition2)
+        Me.Panel_NoConditions.Controls.Add(Me.Btn_NewListCondition2)
+        Me.Panel_NoConditions.Controls.Add(Me.Btn_NewRangeCondition2)
+        Me.Panel_NoConditions.Controls.Add(Me.Btn_ImportFilter)
+        Me.Panel_NoConditions.Controls.Add(Me.LabelNC8)
+        Me.Panel_NoConditions.Controls.Add(Me.LabelNC14)
+        Me.Panel_NoConditions.Controls.Add(Me.LabelNC11)
+        Me.Panel_NoConditions.Controls.Add(Me.LabelNC10)
+        Me.Panel_NoConditions.Controls.Add(Me.Heading_NoConditions)
+        Me.Panel_NoConditions.Controls.Add(Me.LabelNC13)
+        Me.Panel_NoConditions.Controls.Add(Me.LabelNC12)
+        Me.Panel_NoConditions.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.Panel_NoConditions.Location = New System.Drawing.Point(0, 0)
+        Me.Panel_NoConditions.Name = Charting.StringTable2.GetText(182354)
+        Me.Panel_NoConditions.Size = New System.Drawing.Size(706, 352)
+        Me.Panel_NoConditions.TabIndex = 50
+        '
+        'LabelNC5
+        '
+        Me.LabelNC5.AutoSize = True
+        Me.LabelNC5.Location = New System.Drawing.Point(8, 72)
+        Me.LabelNC5.Name = Charting.StringTable2.GetText(23007)
+        Me.LabelNC5.Size = New System.Drawing.Size(162, 16)
+        Me.LabelNC5.TabIndex = 176
+        Me.LabelNC5.Text = Charting.StringTable2.GetText(182391)
+        '
+        'Btn_NewAdvancedCondition2
+        '
+        Me.Btn_NewAdvancedCondition2.Location = New System.Drawing.Point(231, 193)
+        Me.Btn_NewAdvancedCondition2.Name = Charting.StringTable2.GetText(182444)
+        Me.Btn_NewAdvancedCondition2.Size = New System.Drawing.Size(244, 35)
+        Me.Btn_NewAdvancedCondition2.TabIndex = 3
+        Me.Btn_NewAdvancedCondition2.Tag = Charting.StringTable2.GetText(182495)
+        Me.Btn_NewAdvancedCondition2.Text = Charting.StringTable2.GetText(182502)
+        Me.Btn_NewAdvancedCondition2.UseVisualStyleBackColor = True
+        '
+        'Btn_NewListCondition2
+        '
+        Me.Btn_NewListCondition2.Location = New System.Drawing.Point(231, 101)
+        Me.Btn_NewListCondition2.Name = Charting.StringTable2.GetText(182561)
+        Me.Btn_NewListCondition2.Size = New System.Drawing.Size(244, 35)
+        Me.Btn_NewListCondition2.TabIndex = 1
+        Me.Btn_NewListCondition2.Tag = Charting.StringTable2.GetText(182604)
+        Me.Btn_NewListCondition2.Text = Charting.StringTable2.GetText(182611)
+        Me.Btn_NewListCondition2.UseVisualStyleBackColor = True
+        '
+        'Btn_NewRangeCondition2
+        '
+        Me.Btn_NewRangeCondition2.Location = New System.Drawing.Point(231, 147)
+        Me.Btn_NewRangeCondition2.Name = Charting.StringTable2.GetText(182662)
+        Me.Btn_NewRangeCondition2.Size = New System.Drawing.Size(244, 35)
+        Me.Btn_NewRangeCondition2.TabIndex = 2
+        Me.Btn_NewRangeCondition2.Tag = Charting.StringTable2.GetText(182707)
+        Me.Btn_NewRangeCondition2.Text = Charting.StringTable2.GetText(182714)
+        Me.Btn_NewRangeCondition2.UseVisualStyleBackColor = True
+        '
+        'Btn_ImportFilter
+        '
+        Me.Btn_ImportFilter.Location = New System.Drawing.Point(231, 258)
+        Me.Btn_ImportFilter.Name = Charting.StringTable2.GetText(182767)
+        Me.Btn_ImportFilter.Size = New System.Drawing.Size(244, 35)
+        Me.Btn_ImportFilter.TabIndex = 4
+        Me.Btn_ImportFilter.Tag = Charting.StringTable2.GetText(182800)
+        Me.Btn_ImportFilter.Text = Charting.StringTable2.GetText(182807)
+        Me.Btn_ImportFilter.UseVisualStyleBackColor = True
+        '
+        'LabelNC8
+        '
+        Me.LabelNC8.AutoSize = True
+        Me.LabelNC8.Location = New System.Drawing.Point(8, 317)
+        Me.LabelNC8.Name = Charting.StringTable2.GetText(38484)
+        Me.LabelNC8.Size = New System.Drawing.Size(160, 16)
+        Me.LabelNC8.TabIndex = 173
+        Me.LabelNC8.Text = Charting.StringTable2.GetText(182870)
+        Me.LabelNC8.Visible = False
+        '
+        'LabelNC14
+        '
+        Me.LabelNC14.AutoSize = True
+        Me.LabelNC14.Font = New System.Drawing.Font(Charting.StringTable2.GetText(261), 7.6!, System.Drawing.FontStyle.Bold)
+        Me.LabelNC14.Location = New System.Drawing.Point(466, 317)
+        Me.LabelNC14.Name = Charting.StringTable2.GetText(19290)
+        Me.LabelNC14.Size = New System.Drawing.Size(172, 16)
+        Me.LabelNC14.TabIndex = 172
+        Me.LabelNC14.Text = Charting.StringTable2.GetText(182925)
+        Me.LabelNC14.Visible = False
+        '
+        'LabelNC11
+        '
+        Me.LabelNC11.AutoSize = True
+        Me.LabelNC11.Font = New System.Drawing.Font(Charting.StringTable2.GetText(261), 7.6!, System.Drawing.FontStyle.Bold)
+        Me.LabelNC11.Location = New System.Drawing.Point(298, 317)
+        Me.LabelNC11.Name = Charting.StringTable2.GetText(2464)
+        Me.LabelNC11.Size = New System.Drawing.Size(148, 16)
+        Me.LabelNC11.TabIndex = 171
+        Me.LabelNC11.Text = Charting.StringTable2.GetText(182972)
+        Me.LabelNC11.Visible = False
+        '
+        'LabelNC10
+        '
+        Me.LabelNC10.AutoSize = True
+        Me.LabelNC10.Font = New System.Drawing.Font(Charting.StringTable2.GetText(261), 7.6!, System.Drawing.FontStyle.Bold)
+        Me.LabelNC10.Location = New System.Drawing.Point(168, 317)
+        Me.LabelNC10.Name = Charting.StringTable2.GetText(2530)
+        Me.LabelNC10.Size = New System.Drawing.Size(130, 16)
+        Me.LabelNC10.TabIndex = 170
+        Me.LabelNC10.Text = Charting.StringTable2.GetText(183013)
+        Me.LabelNC10.Visible = False
+        '
+        'Heading_NoConditions
+        '
+        Me.Heading_NoConditions.Dock = System.Windows.Forms.DockStyle.Top
+        Me.Heading_NoConditions.LabelText = Charting.StringTable2.GetText(183052)
+        Me.Heading_NoConditions.Location = New System.Drawing.Point(0, 0)
+        Me.Heading_NoConditions.Name = Charting.StringTable2.GetText(183093)
+        Me.Heading_NoConditions.Size = New System.Drawing.Size(706, 21)
+        Me.Heading_NoConditions.TabIndex = 169
+        '
+        'LabelNC13
+        '
+        Me.LabelNC13.AutoSize = True
+        Me.LabelNC13.Font = New System.Drawing.Font(Charting.StringTable2.GetText(261), 9.0!, System.Drawing.FontStyle.Bold)
+        Me.LabelNC13.ForeColor = System.Drawing.Color.Red
+        Me.LabelNC13.Location = New System.Drawing.Point(8, 38)
+        Me.LabelNC13.Name = Charting.StringTable2.GetText(5419)
+        Me.LabelNC13.Size = New System.Drawing.Size(409, 18)
+        Me.LabelNC13.TabIndex = 0
+        Me.LabelNC13.Text = Charting.StringTable2.GetText(183134)
+        '
+        'LabelNC12
+        '
+        Me.LabelNC12.AutoSize = True
+        Me.LabelNC12.Location = New System.Drawing.Point(446, 317)
+        Me.LabelNC12.Name = Charting.StringTable2.GetText(37149)
+        Me.LabelNC12.Size = New System.Drawing.Size(20, 16)
+        Me.LabelNC12.TabIndex = 175
+        Me.LabelNC12.Text = Charting.StringTable2.GetText(183249)
+        Me.LabelNC12.Visible = False
+        '
+        'LabelNC9
+        '
+        Me.LabelNC9.AutoSize = True
+        Me.LabelNC9.Location = New System.Drawing.Point(7, 109)
+        Me.LabelNC9.Name = Charting.StringTable2.GetText(2550)
+        Me.LabelNC9.Size = New System.Drawing.Size(105, 16)
+        Me.LabelNC9.TabIndex = 40
+        Me.LabelNC9.Text = Charting.StringTable2.GetText(183254)
+        '
+        'Btn_NewAdvancedCondition
+        '
+        Me.Btn_NewAdvancedCondition.Location = New System.Drawing.Point(546, 209)
+        Me.Btn_NewAdvancedCondition.Name = Charting.StringTable2.GetText(183291)
+        Me.Btn_NewAdvancedCondition.Size = New System.Drawing.Size(178, 35)
+        Me.Btn_NewAdvancedCondition.TabIndex = 13
+        Me.Btn_NewAdvancedCondition.Tag = Charting.StringTable2.GetText(182495)
+        Me.Btn_NewAdvancedCondition.Text = Charting.StringTable2.GetText(183340)
+        Me.Btn_NewAdvancedCondition.UseVisualStyleBackColor = True
+        '
+        'Label_FilterHeading
+        '
+        Me.Label_FilterHeading.AutoSize = True
+        Me.Label_FilterHeading.Font = New System.Drawing.Font(Charting.StringTable2.GetText(261), 10.0!, System.Drawing.FontStyle.Bold)
+        Me.Label_FilterHeading.ForeColor = System.Drawing.Color.DarkBlue
+        Me.Label_FilterHeading.Location = New System.Drawing.Point(6, 10)
+        Me.Label_FilterHeading.Name = Charting.StringTable2.GetText(183387)
+        Me.Label_FilterHeading.Size = New System.Drawing.Size(99, 21)
+        Me.Label_FilterHeading.TabIndex = 151
+        Me.Label_FilterHeading.Text = Charting.StringTable2.GetText(183426)
+        '
+        'RB_Any
+        '
+        Me.RB_Any.AutoSize = True
+        Me.RB_Any.Location = New System.Drawing.Point(159, 73)
+        Me.RB_Any.Name = Charting.StringTable2.GetText(183449)
+        Me.RB_Any.Size = New System.Drawing.Size(330, 20)
+        Me.RB_Any.TabIndex = 1
+        Me.RB_Any.Tag = Charting.StringTable2.GetText(183462)
+        Me.RB_Any.Text = Charting.StringTable2.GetText(183469)
+        Me.RB_Any.UseVisualStyleBackColor = True
+        '
+        'ListBox_FilterConditions
+        '
+        Me.ListBox_FilterConditions.BackColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(229, Byte), Integer))
+        Me.ListBox_FilterConditions.FormattingEnabled = True
+        Me.ListBox_FilterConditions.ItemHeight = 16
+        Me.ListBox_FilterConditions.Location = New System.Drawing.Point(10, 128)
+        Me.ListBox_FilterConditions.Margin = New System.Windows.Forms.Padding(3, 3, 3, 15)
+        Me.ListBox_FilterConditions.Name = Charting.StringTable2.GetText(183580)
+        Me.ListBox_FilterConditions.ScrollAlwaysVisible = True
+        Me.ListBox_FilterConditions.Size = New System.Drawing.Size(530, 164)
+        Me.ListBox_FilterConditions.TabIndex = 10
+        Me.ListBox_FilterConditions.Tag = Charting.StringTable2.GetText(183629)
+        '
+        'RB_All
+        '
+        Me.RB_All.AutoSize = True
+        Me.RB_All.Checked = True
+        Me.RB_All.Location = New System.Drawing.Point(159, 47)
+        Me.RB_All.Name = Charting.StringTable2.GetText(183636)
+        Me.RB_All.Size = New System.Drawing.Size(252, 20)
+        Me.RB_All.TabIndex = 0
+        Me.RB_All.TabStop = True
+        Me.RB_All.Tag = Charting.StringTable2.GetText(183462)
+        Me.RB_All.Text = Charting.StringTable2.GetText(183649)
+        Me.RB_All.UseVisualStyleBackColor = True
+        '
+        'Btn_DeleteCondition
+        '
+        Me.Btn_DeleteCondition.Location = New System.Drawing.Point(546, 258)
+        Me.Btn_DeleteCondition.Margin = New System.Windows.Forms.Padding(3, 3, 0, 3)
+        Me.Btn_DeleteCondition.Name = Charting.StringTable2.GetText(183730)
+        Me.Btn_DeleteCondition.Size = New System.Drawing.Size(178, 35)
+        Me.Btn_DeleteCondition.TabIndex = 14
+        Me.Btn_DeleteCondition.Tag = Charting.StringTable2.GetText(183769)
+        Me.Btn_DeleteCondition.Text = Charting.StringTable2.GetText(183776)
+        Me.Btn_DeleteCondition.UseVisualStyleBackColor = True
+        '
+        'LabelNC3
+        '
+        Me.LabelNC3.AutoSize = True
+        Me.LabelNC3.Location = New System.Drawing.Point(7, 49)
+        Me.LabelNC3.Name = Charting.StringTable2.GetText(1565)
+        Me.LabelNC3.Size = New System.Drawing.Size(135, 16)
+        Me.LabelNC3.TabIndex = 2
+        Me.LabelNC3.Text = Charting.StringTable2.GetText(183791)
+        '
+        'Btn_NewListCondition
+        '
+        Me.Btn_NewListCondition.Location = New System.Drawing.Point(546, 127)
+        Me.Btn_NewListCondition.Name = Charting.StringTable2.GetText(183836)
+        Me.Btn_NewListCondition.Size = New System.Drawing.Size(178, 35)
+        Me.Btn_NewListCondition.TabIndex = 11
+        Me.Btn_NewListCondition.Tag = Charting.StringTable2.GetText(182604)
+        Me.Btn_NewListCondition.Text = Charting.StringTable2.GetText(183877)
+        Me.Btn_NewListCondition.UseVisualStyleBackColor = True
+        '
+        'Btn_NewRangeCondition
+        '
+        Me.Btn_NewRangeCondition.Location = New System.Drawing.Point(546, 168)
+        Me.Btn_NewRangeCondition.Name = Charting.StringTable2.GetText(183916)
+        Me.Btn_NewRangeCondition.Size = New System.Drawing.Size(178, 35)
+        Me.Btn_NewRangeCondition.TabIndex = 12
+        Me.Btn_NewRangeCondition.Tag = Charting.StringTable2.GetText(182707)
+        Me.Btn_NewRangeCondition.Text = Charting.StringTable2.GetText(183959)
+        Me.Btn_NewRangeCondition.UseVisualStyleBackColor = True
+        '
+        'PanelBlueBorder3
+        '
+        Me.PanelBlueBorder3.Controls.Add(Me.Panel_Help)
+        Me.PanelBlueBorder3.Location = New System.Drawing.Point(0, 0)
+        Me.PanelBlueBorder3.Name = Charting.StringTable2.GetText(43652)
+        Me.PanelBlueBorder3.Padding = New System.Windows.Forms.Padding(1)
+        Me.PanelBlueBorder3.Size = New System.Drawing.Size(271, 668)
+        Me.PanelBlueBorder3.TabIndex = 3
+        '
+        'Panel_Help
+        '
+        Me.Panel_Help.BackColor = System.Drawing.Color.FromArgb(CType(CType(251, Byte), Integer), CType(CType(251, Byte), Integer), CType(CType(251, Byte), Integer))
+        Me.Panel_Help.Controls.Add(Me.RichTextBox_Notes)
+        Me.Panel_Help.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.Panel_Help.Location = New System.Drawing.Point(1, 1)
+        Me.Panel_Help.Name = Charting.StringTable2.GetText(19905)
+        Me.Panel_Help.Padding = New System.Windows.Forms.Padding(5)
+        Me.Panel_Help.Size = New System.Drawing.Size(269, 666)
+        Me.Panel_Help.TabIndex = 4
+        '
+        'RichTextBox_Notes
+        '
+        Me.RichTextBox_Notes.BackColor = System.Drawing.Color.FromArgb(CType(CType(251, Byte), Integer), CType(CType(251, Byte), Integer), CType(CType(251, Byte), Integer))
+        Me.RichTextBox_Notes.BorderStyle = System.Windows.Forms.BorderStyle.None
+        Me.RichTextBox_Notes.DetectUrls = False
+        Me.RichTextBox_Notes.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.RichTextBox_Notes.Location = New System.Drawing.Point(5, 5)
+        Me.RichTextBox_Notes.Name = Charting.StringTable2.GetText(43706)
+        Me.RichTextBox_Notes.ReadOnly = True
+        Me.RichTextBox_Notes.ScrollBars = System.Windows.Forms.RichTextBoxScrollBars.Vertical
+        Me.RichTextBox_Notes.Size = New System.Drawing.Size(259, 656)
+        Me.RichTextBox_Notes.TabIndex = 0
+        Me.RichTextBox_Notes.TabStop = False
+        Me.RichTextBox_Notes.Text = ""
+        '
+        'PanelNC112
+        '
+        Me.PanelNC112.BackColor = System.Drawing.Color.FromArgb(CType(CType(247, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(247, Byte), Integer))
+        Me.PanelNC112.Controls.Add(Me.PanelNC17)
+        Me.PanelNC112.Controls.Add(Me.MenuStrip1)
+        Me.PanelNC112.Dock = System.Windows.Forms.DockStyle.Top
+        Me.PanelNC112.Location = New System.Drawing.Point(5, 0)
+        Me.PanelNC112.Name = Charting.StringTable2.GetText(44185)
+        Me.PanelNC112.Size = New System.Drawing.Size(1011, 28)
+        Me.PanelNC112.TabIndex = 506
+        '
+        'PanelNC17
+        '
+        Me.PanelNC17.AutoSize = True
+        Me.PanelNC17.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
+        Me.PanelNC17.Controls.Add(Me.Btn_Video)
+        Me.PanelNC17.Controls.Add(Me.Btn_Help)
+        Me.PanelNC17.Dock = System.Windows.Forms.DockStyle.Right
+        Me.PanelNC17.Location = New System.Drawing.Point(959, 0)
+        Me.PanelNC17.Name = Charting.StringTable2.GetText(45041)
+        Me.PanelNC17.Padding = New System.Windows.Forms.Padding(0, 1, 0, 1)
+        Me.PanelNC17.Size = New System.Drawing.Size(52, 28)
+        Me.PanelNC17.TabIndex = 504
+        '
+        'Btn_Video
+        '
+        Me.Btn_Video.BackColor = System.Drawing.Color.Transparent
+        Me.Btn_Video.Dock = System.Windows.Forms.DockStyle.Right
+        Me.Btn_Video.FlatAppearance.BorderColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
+        Me.Btn_Video.FlatAppearance.BorderSize = 0
+        Me.Btn_Video.FlatAppearance.MouseDownBackColor = System.Drawing.Color.Transparent
+        Me.Btn_Video.FlatAppearance.MouseOverBackColor = System.Drawing.Color.Transparent
+        Me.Btn_Video.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.Btn_Video.Font = New System.Drawing.Font(Charting.StringTable2.GetText(261), 6.2!)
+        Me.Btn_Video.ForeColor = System.Drawing.Color.FromArgb(CType(CType(48, Byte), Integer), CType(CType(82, Byte), Integer), CType(CType(124, Byte), Integer))
+        Me.Btn_Video.Image = Charting.ImageResources.Video_Small
+        Me.Btn_Video.Location = New System.Drawing.Point(0, 1)
+        Me.Btn_Video.Name = Charting.StringTable2.GetText(171021)
+        Me.Btn_Video.Size = New System.Drawing.Size(26, 26)
+        Me.Btn_Video.TabIndex = 1
+        Me.Btn_Video.Tag = ""
+        Me.Btn_Video.UseVisualStyleBackColor = True
+        '
+        'Btn_Help
+        '
+        Me.Btn_Help.BackColor = System.Drawing.Color.Transparent
+        Me.Btn_Help.Dock = System.Windows.Forms.DockStyle.Right
+        Me.Btn_Help.FlatAppearance.BorderColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
+        Me.Btn_Help.FlatAppearance.BorderSize = 0
+        Me.Btn_Help.FlatAppearance.MouseDownBackColor = System.Drawing.Color.Transparent
+        Me.Btn_Help.FlatAppearance.MouseOverBackColor = System.Drawing.Color.Transparent
+        Me.Btn_Help.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.Btn_Help.Image = Charting.ImageResources.Help_Small
+        Me.Btn_Help.Location = New System.Drawing.Point(26, 1)
+        Me.Btn_Help.Name = Charting.StringTable2.GetText(45062)
+        Me.Btn_Help.Size = New System.Drawing.Size(26, 26)
+        Me.Btn_Help.TabIndex = 2
+        Me.ToolTipNC1.SetToolTip(Me.Btn_Help, Charting.StringTable2.GetText(184000))
+        Me.Btn_Help.UseVisualStyleBackColor = True
+        '
+        'MenuStrip1
+        '
+        Me.MenuStrip1.BackColor = System.Drawing.Color.FromArgb(CType(CType(247, Byte), Integer), CType(CType(247, Byte), Integer), CType(CType(247, Byte), Integer))
+        Me.MenuStrip1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.MenuStrip1.Font = New System.Drawing.Font(Charting.StringTable2.GetText(2164), 9.0!)
+        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_File, Me.Menu_Help})
+        Me.MenuStrip1.Location = New System.Drawing.Point(0, 0)
+        Me.MenuStrip1.Name = Charting.StringTable2.GetText(44206)
+        Me.MenuStrip1.Padding = New System.Windows.Forms.Padding(5, 2, 0, 2)
+        Me.MenuStrip1.Size = New System.Drawing.Size(1011, 28)
+        Me.MenuStrip1.TabIndex = 0
+        Me.MenuStrip1.Text = Charting.StringTable2.GetText(44206)
+        '
+        'Menu_File
+        '
+        Me.Menu_File.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
+        Me.Menu_File.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_File_Load, Me.Menu_File_Save})
+        Me.Menu_File.Name = Charting.StringTable2.GetText(44227)
+        Me.Menu_File.Size = New System.Drawing.Size(43, 24)
+        Me.Menu_File.Text = Charting.StringTable2.GetText(44246)
+        '
+        'Menu_File_Load
+        '
+        Me.Menu_File_Load.Image = Charting.ImageResources.File_Open
+        Me.Menu_File_Load.Name = Charting.StringTable2.GetText(44346)
+        Me.Menu_File_Load.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.O), System.Windows.Forms.Keys)
+        Me.Menu_File_Load.Size = New System.Drawing.Size(326, 22)
+        Me.Menu_File_Load.Text = Charting.StringTable2.GetText(184009)
+        '
+        'Menu_File_Save
+        '
+        Me.Menu_File_Save.Image = Charting.ImageResources.File_Save
+        Me.Menu_File_Save.Name = Charting.StringTable2.GetText(44456)
+        Me.Menu_File_Save.ShortcutKeys = CType((System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.S), System.Windows.Forms.Keys)
+        Me.Menu_File_Save.Size = New System.Drawing.Size(326, 22)
+        Me.Menu_File_Save.Text = Charting.StringTable2.GetText(184074)
+        '
+        'Menu_Help
+        '
+        Me.Menu_Help.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Menu_Help_Filter, Me.Menu_Help_Video})
+        Me.Menu_Help.Name = Charting.StringTable2.GetText(44815)
+        Me.Menu_Help.Size = New System.Drawing.Size(49, 24)
+        Me.Menu_Help.Text = Charting.StringTable2.GetText(44834)
+        '
+        'Menu_Help_Filter
+        '
+        Me.Menu_Help_Filter.Image = Charting.ImageResources.Help_Small
+        Me.Menu_Help_Filter.Name = Charting.StringTable2.GetText(184119)
+        Me.Menu_Help_Filter.ShortcutKeys = System.Windows.Forms.Keys.F1
+        Me.Menu_Help_Filter.Size = New System.Drawing.Size(175, 22)
+        Me.Menu_Help_Filter.Text = Charting.StringTable2.GetText(184152)
+        '
+        'Menu_Help_Video
+        '
+        Me.Menu_Help_Video.Image = Charting.ImageResources.Video_Small
+        Me.Menu_Help_Video.Name = Charting.StringTable2.GetText(184177)
+        Me.Menu_Help_Video.Size = New System.Drawing.Size(175, 22)
+        Me.Menu_Help_Video.Text = Charting.StringTable2.GetText(184208)
+        '
+        'NavButtonsPanel
+        '
+        Me.NavButtonsPanel.Controls.Add(Me.Btn_Cancel)
+        Me.NavButtonsPanel.Controls.Add(Me.Btn_OK)
+        Me.NavButtonsPanel.Dock = System.Windows.Forms.DockStyle.Bottom
+        Me.NavButtonsPanel.Location = New System.Drawing.Point(5, 696)
+        Me.NavButtonsPanel.Name = Charting.StringTable2.GetText(172253)
+        Me.NavButtonsPanel.Size = New System.Drawing.Size(1011, 45)
+        Me.NavButtonsPanel.TabIndex = 123
+        '
+        'Btn_Cancel
+        '
+        Me.Btn_Cancel.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.Btn_Cancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.Btn_Cancel.Location = New System.Drawing.Point(911, 5)
+        Me.Btn_Cancel.Name = Charting.StringTable2.GetText(44115)
+        Me.Btn_Cancel.Size = New System.Drawing.Size(100, 35)
+        Me.Btn_Cancel.TabIndex = 121
+        Me.Btn_Cancel.Text = Charting.StringTable2.GetText(44143)
+        Me.Btn_Cancel.UseVisualStyleBackColor = True
+        '
+        'Btn_OK
+        '
+        Me.Btn_OK.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.Btn_OK.DialogResult = System.Windows.Forms.DialogResult.OK
+        Me.Btn_OK.Location = New System.Drawing.Point(806, 5)
+        Me.Btn_OK.Name = Charting.StringTable2.GetText(44158)
+        Me.Btn_OK.Size = New System.Drawing.Size(100, 35)
+        Me.Btn_OK.TabIndex = 120
+        Me.Btn_OK.Text = Charting.StringTable2.GetText(44178)
+        Me.Btn_OK.UseVisualStyleBackColor = True
         '
         'FilterEditFrmNew
         '
@@ -1444,37 +1445,37 @@ Partial Public NotInheritable Class FilterEditFrmNew
         Me.SplitContainer1.Panel1.ResumeLayout(False)
         Me.SplitContainer1.Panel2.ResumeLayout(False)
         Me.SplitContainer1.ResumeLayout(False)
-        Me.PanelBorderLeft.ResumeLayout(False)
-        Me.PanelMain.ResumeLayout(False)
-        Me.PanelMain.PerformLayout()
-        Me.PanelTabs.ResumeLayout(False)
-        Me.TabControlOptions.ResumeLayout(False)
+        Me.PanelBlueBorder1.ResumeLayout(False)
+        Me.Panel_FilterBack.ResumeLayout(False)
+        Me.Panel_FilterBack.PerformLayout()
+        Me.Panel_ConditionEditor.ResumeLayout(False)
+        Me.TabControlNC1.ResumeLayout(False)
         Me.TabPage1.ResumeLayout(False)
-        Me.PanelPage1.ResumeLayout(False)
-        Me.PanelPage1.PerformLayout()
-        CType(Me.SpinColumns1, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.Panel_ListCondition.ResumeLayout(False)
+        Me.Panel_ListCondition.PerformLayout()
+        CType(Me.SpinBox_NumListCols, System.ComponentModel.ISupportInitialize).EndInit()
         Me.TabPage2.ResumeLayout(False)
-        Me.PanelPage2.ResumeLayout(False)
-        Me.PanelPage2.PerformLayout()
+        Me.Panel_RangeCondition.ResumeLayout(False)
+        Me.Panel_RangeCondition.PerformLayout()
         Me.TabPage3.ResumeLayout(False)
-        Me.PanelPage3.ResumeLayout(False)
-        Me.PanelPage3.PerformLayout()
-        Me.PanelKeypad.ResumeLayout(False)
-        Me.PanelFunctions.ResumeLayout(False)
-        Me.PanelFunctions.PerformLayout()
-        CType(Me.SpinColumns3, System.ComponentModel.ISupportInitialize).EndInit()
-        Me.PanelExpressionBorder.ResumeLayout(False)
+        Me.Panel_AdvancedCondition.ResumeLayout(False)
+        Me.Panel_AdvancedCondition.PerformLayout()
+        Me.PanelCurvedNC1.ResumeLayout(False)
+        Me.PanelCurvedNC3.ResumeLayout(False)
+        Me.PanelCurvedNC3.PerformLayout()
+        CType(Me.SpinBox_NumVarCols, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.PanelBlueBorder2.ResumeLayout(False)
         Me.TabPage4.ResumeLayout(False)
-        Me.PanelPage4.ResumeLayout(False)
-        Me.PanelPage4.PerformLayout()
-        Me.PanelBorderRight.ResumeLayout(False)
-        Me.PanelHelp.ResumeLayout(False)
-        Me.PanelMenu.ResumeLayout(False)
-        Me.PanelMenu.PerformLayout()
-        Me.PanelMenuButtons.ResumeLayout(False)
-        Me.MenuStripMain.ResumeLayout(False)
-        Me.MenuStripMain.PerformLayout()
-        Me.PanelBottom.ResumeLayout(False)
+        Me.Panel_NoConditions.ResumeLayout(False)
+        Me.Panel_NoConditions.PerformLayout()
+        Me.PanelBlueBorder3.ResumeLayout(False)
+        Me.Panel_Help.ResumeLayout(False)
+        Me.PanelNC112.ResumeLayout(False)
+        Me.PanelNC112.PerformLayout()
+        Me.PanelNC17.ResumeLayout(False)
+        Me.MenuStrip1.ResumeLayout(False)
+        Me.MenuStrip1.PerformLayout()
+        Me.NavButtonsPanel.ResumeLayout(False)
         Me.ResumeLayout(False)
 
     End Sub
