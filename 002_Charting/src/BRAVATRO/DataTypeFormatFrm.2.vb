@@ -4,7 +4,7 @@ Namespace BRAVATRO
 Partial Public NotInheritable Class DataTypeFormatFrm
 	Inherits Form
 
-	Private Sub OnFormLoad(ByVal d As Object, ByVal e As System.EventArgs)
+	Private Sub OnFormLoad(ByVal d As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 		' Stays False until every label and heading is filled, so it shows whether loading has
 		' finished.
 		_initialized = False
@@ -13,7 +13,7 @@ Partial Public NotInheritable Class DataTypeFormatFrm
 		Me.Height = 730
 		' Scaling runs after the fixed size is set, so the 585 by 730 size is scaled too.
 		DpiScaler.ScaleForm(Me, False)
-		btnSaveMethod.Image = DpiScaler.ResizeImage(btnSaveMethod.Image, 1.0, True)
+		Btn_Video.Image = DpiScaler.ResizeImage(Btn_Video.Image, 1.0, True)
 
 		' Placed after scaling, so the centering uses the final size.
 		AppHelpers.PositionForm(AppHelpers.FormPosition.CenterOnGrid, AppContext.ChartFormFactory.ActiveForm(), Me)
@@ -22,187 +22,196 @@ Partial Public NotInheritable Class DataTypeFormatFrm
 		ExportHelpers.ReadVarInfoField(ImportSettings.VariableField.All, _columnIndex, _varInfo)
 		' An empty format shows the same text that PopulateOptions puts first in every list.
 		If _varInfo.Format.Length = 0 Then
-			lblCurFormat.Text = StringTable2.GetText(24269)
+			FormatWasLabel.Text = StringTable2.GetText(24269)
 		Else
-			lblCurFormat.Text = _varInfo.Format
+			FormatWasLabel.Text = _varInfo.Format
 		End If
 
 		SizeDialogBox()
 
-		HeadingUnderline1.LabelText = StringTable2.GetText(171126) & _columnIndex & StringTable2.GetText(49368) & FormatHelpers.BuildNameForDisplay(AppHelpers.ShortenName(_varInfo.Name, 10), False) & StringTable2.GetText(36886)
+		HeadingUnderline3.LabelText = StringTable2.GetText(171126) & _columnIndex & StringTable2.GetText(49368) & FormatHelpers.BuildNameForDisplay(AppHelpers.ShortenName(_varInfo.Name, 10), False) & StringTable2.GetText(36886)
 
 		HeadingUnderline2.LabelText = StringTable2.GetText(171169) & _columnIndex & StringTable2.GetText(49368) & FormatHelpers.BuildNameForDisplay(AppHelpers.ShortenName(_varInfo.Name, 10), False) & StringTable2.GetText(171222)
 
 		ColorDataSection()
 
+		' The column's data type picks its option list, then its format sets the controls.
+		ReDim _savedIndices(2)
+		Select Case _varInfo.DataType
+			Case ValueModule.DataKind.Text2 : DataTypeRB_Text.Checked = True
+			Case ValueModule.DataKind.Date2 : DataTypeRB_Date.Checked = True
+			Case Else : DataTypeRB_General.Checked = True
+		End Select
+		ApplyFormatToControls()
+
 		_initialized = True
 	End Sub
 
-	Private Sub OnOptionChanged(ByVal d As Object, ByVal e As System.EventArgs)
+	Private Sub OnOptionChanged(ByVal d As Object, ByVal e As System.EventArgs) Handles DataTypeRB_General.CheckedChanged, DataTypeRB_Text.CheckedChanged, DataTypeRB_Date.CheckedChanged
 		' CheckedChanged fires for the button losing its check as well as the one gaining it.
 		' Acting only on the checked one keeps the list from being rebuilt twice.
 		If CType(d, RadioButton).Checked Then
-			If radNumeric.Checked Then
+			If DataTypeRB_General.Checked Then
 				' Clear drops the selection, so the saved index is applied only after refilling.
 				' It must fit the new list: 0 to 6 numeric, 0 text, 0 to 4 date/time.
 				PopulateOptions(0)
-				lstDataTypeFormat.SelectedIndex = _savedIndices(0)
+				FormatCategoryListBox.SelectedIndex = _savedIndices(0)
 				_dateFormatOptions = ValueModule.DataKind.Ascending2
-			ElseIf radTxtDates.Checked Then
+			ElseIf DataTypeRB_Text.Checked Then
 				PopulateOptions(1)
-				lstDataTypeFormat.SelectedIndex = _savedIndices(1)
+				FormatCategoryListBox.SelectedIndex = _savedIndices(1)
 				_dateFormatOptions = ValueModule.DataKind.Text2
-			ElseIf radDateTime.Checked Then
+			ElseIf DataTypeRB_Date.Checked Then
 				PopulateOptions(2)
-				lstDataTypeFormat.SelectedIndex = _savedIndices(2)
+				FormatCategoryListBox.SelectedIndex = _savedIndices(2)
 				_dateFormatOptions = ValueModule.DataKind.Date2
 			End If
 		End If
 	End Sub
 
-	Private Sub UpdateControlLayout(ByVal d As Object, ByVal e As System.EventArgs)
+	Private Sub UpdateControlLayout(ByVal d As Object, ByVal e As System.EventArgs) Handles FormatCategoryListBox.SelectedIndexChanged
 		'Everything gets hidden and will be re-shown
-		radnumerictrim.Visible = False
-		radnumericround.Visible = False
-		lblnumprecision.Visible = False
-		radNumDenom.Visible = False
-		radNumTrans.Visible = False
-		lblDelimDInfo.Visible = False
-		cmbDateList.Visible = False
-		pnlDateWords.Visible = False
-		pnlDateList.Visible = False
-		lblDateTImeInfo.Visible = False
+		FormatDecPlacesPanel.Visible = False
+		FormatThousandsCB.Visible = False
+		FormatNegNumPanel.Visible = False
+		FormatCurrencySymPanel.Visible = False
+		FormatPercentSpaceCB.Visible = False
+		FormatScientificCharCB.Visible = False
+		FormatSpecialPanel.Visible = False
+		FormatCustomPanel.Visible = False
+		FormatDatePanel.Visible = False
+		GeneralLabel.Visible = False
 
-		If radNumeric.Checked Then
+		If DataTypeRB_General.Checked Then
 			' Stored before the layout changes, so switching kinds and back restores this choice.
-			_savedIndices(0) = lstDataTypeFormat.SelectedIndex
-			Select Case lstDataTypeFormat.SelectedIndex
+			_savedIndices(0) = FormatCategoryListBox.SelectedIndex
+			Select Case FormatCategoryListBox.SelectedIndex
 				Case 0
-					lblDateTImeInfo.Location = radnumerictrim.Location
-					lblDateTImeInfo.Text = StringTable2.GetText(169137)
-					lblDateTImeInfo.Visible = True
+					GeneralLabel.Location = FormatDecPlacesPanel.Location
+					GeneralLabel.Text = StringTable2.GetText(169137)
+					GeneralLabel.Visible = True
 				Case 1
-					radnumerictrim.Visible = True
-					radnumericround.Visible = True
-					lblnumprecision.Visible = True
+					FormatDecPlacesPanel.Visible = True
+					FormatThousandsCB.Visible = True
+					FormatNegNumPanel.Visible = True
 				Case 2
 					' The location is copied again before the offset, so the 4 pixel shift does
 					' not build up on each call.
-					radNumDenom.Location = radnumericround.Location
-					radNumDenom.Top -= 4
-					radnumerictrim.Visible = True
-					lblnumprecision.Visible = True
-					radNumDenom.Visible = True
+					FormatCurrencySymPanel.Location = FormatThousandsCB.Location
+					FormatCurrencySymPanel.Top -= 4
+					FormatDecPlacesPanel.Visible = True
+					FormatNegNumPanel.Visible = True
+					FormatCurrencySymPanel.Visible = True
 				Case 3
-					radNumTrans.Left = radnumericround.Left
-					radnumerictrim.Visible = True
-					lblnumprecision.Visible = True
-					radNumTrans.Visible = True
+					FormatPercentSpaceCB.Left = FormatThousandsCB.Left
+					FormatDecPlacesPanel.Visible = True
+					FormatNegNumPanel.Visible = True
+					FormatPercentSpaceCB.Visible = True
 				Case 4
-					lblDelimDInfo.Left = radnumericround.Left
-					radnumerictrim.Visible = True
-					lblnumprecision.Visible = True
-					lblDelimDInfo.Visible = True
+					FormatScientificCharCB.Left = FormatThousandsCB.Left
+					FormatDecPlacesPanel.Visible = True
+					FormatNegNumPanel.Visible = True
+					FormatScientificCharCB.Visible = True
 				Case 5
-					cmbDateList.Top = lblFormatTitle.Top
-					cmbDateList.Left = radnumerictrim.Left
-					cmbDateList.Visible = True
+					FormatSpecialPanel.Top = FormatCategoryLabel.Top
+					FormatSpecialPanel.Left = FormatDecPlacesPanel.Left
+					FormatSpecialPanel.Visible = True
 				Case 6
-					pnlDateWords.Top = lblFormatTitle.Top
-					pnlDateWords.Left = radnumerictrim.Left
-					FormatHelpers.PopulateFormatList(0, True, lstDateWords)
-					pnlDateWords.Visible = True
+					FormatCustomPanel.Top = FormatCategoryLabel.Top
+					FormatCustomPanel.Left = FormatDecPlacesPanel.Left
+					FormatHelpers.PopulateFormatList(0, True, FormatCustomListBox)
+					FormatCustomPanel.Visible = True
 			End Select
-		ElseIf radTxtDates.Checked Then
-			_savedIndices(1) = lstDataTypeFormat.SelectedIndex
-			lblDateTImeInfo.Location = radnumerictrim.Location
-			lblDateTImeInfo.Text = StringTable2.GetText(171287)
-			lblDateTImeInfo.Visible = True
-		ElseIf radDateTime.Checked Then
-			_savedIndices(2) = lstDataTypeFormat.SelectedIndex
-			Select Case lstDataTypeFormat.SelectedIndex
+		ElseIf DataTypeRB_Text.Checked Then
+			_savedIndices(1) = FormatCategoryListBox.SelectedIndex
+			GeneralLabel.Location = FormatDecPlacesPanel.Location
+			GeneralLabel.Text = StringTable2.GetText(171287)
+			GeneralLabel.Visible = True
+		ElseIf DataTypeRB_Date.Checked Then
+			_savedIndices(2) = FormatCategoryListBox.SelectedIndex
+			Select Case FormatCategoryListBox.SelectedIndex
 				Case 0
-					lblDateTImeInfo.Location = radnumerictrim.Location
-					lblDateTImeInfo.Text = StringTable2.GetText(171439)
-					lblDateTImeInfo.Visible = True
+					GeneralLabel.Location = FormatDecPlacesPanel.Location
+					GeneralLabel.Text = StringTable2.GetText(171439)
+					GeneralLabel.Visible = True
 				Case 1
-					pnlDateList.Top = lblFormatTitle.Top
-					pnlDateList.Left = radnumerictrim.Left
-					FormatHelpers.PopulateSampleDates(1, lvwDateList)
-					pnlDateList.Visible = True
+					FormatDatePanel.Top = FormatCategoryLabel.Top
+					FormatDatePanel.Left = FormatDecPlacesPanel.Left
+					FormatHelpers.PopulateSampleDates(1, ListView_FormatDate)
+					FormatDatePanel.Visible = True
 				Case 2
-					pnlDateList.Top = lblFormatTitle.Top
-					pnlDateList.Left = radnumerictrim.Left
-					FormatHelpers.PopulateSampleDates(2, lvwDateList)
-					pnlDateList.Visible = True
+					FormatDatePanel.Top = FormatCategoryLabel.Top
+					FormatDatePanel.Left = FormatDecPlacesPanel.Left
+					FormatHelpers.PopulateSampleDates(2, ListView_FormatDate)
+					FormatDatePanel.Visible = True
 				Case 3
-					pnlDateList.Top = lblFormatTitle.Top
-					pnlDateList.Left = radnumerictrim.Left
-					FormatHelpers.PopulateSampleDates(3, lvwDateList)
-					pnlDateList.Visible = True
+					FormatDatePanel.Top = FormatCategoryLabel.Top
+					FormatDatePanel.Left = FormatDecPlacesPanel.Left
+					FormatHelpers.PopulateSampleDates(3, ListView_FormatDate)
+					FormatDatePanel.Visible = True
 				Case 4
-					pnlDateWords.Top = lblFormatTitle.Top
-					pnlDateWords.Left = radnumerictrim.Left
-					FormatHelpers.PopulateFormatList(1, True, lstDateWords)
-					pnlDateWords.Visible = True
+					FormatCustomPanel.Top = FormatCategoryLabel.Top
+					FormatCustomPanel.Left = FormatDecPlacesPanel.Left
+					FormatHelpers.PopulateFormatList(1, True, FormatCustomListBox)
+					FormatCustomPanel.Visible = True
 			End Select
 		End If
 
 		RefreshFormatPreview()
 	End Sub
 
-	Private Sub UpdateValueText(ByVal d As Object, ByVal e As System.EventArgs)
+	Private Sub UpdateValueText(ByVal d As Object, ByVal e As System.EventArgs) Handles FormatCustomListBox.SelectedIndexChanged
 		Dim parts() As String
-		If radNumeric.Checked Then
-			txtTransform.Text = CStr(lstDateWords.SelectedItem)
-		ElseIf radTxtDates.Checked Then
-		ElseIf radDateTime.Checked Then
+		If DataTypeRB_General.Checked Then
+			FormatCustomTextBox.Text = CStr(FormatCustomListBox.SelectedItem)
+		ElseIf DataTypeRB_Text.Checked Then
+		ElseIf DataTypeRB_Date.Checked Then
 			Dim count As Integer
 			' The selected entry must split into at least two fields; the second field is the
 			' format text.
-			count = LineParser.GetColumnCount(CStr(lstDateWords.SelectedItem), StringTable2.GetText(171779), parts)
-			txtTransform.Text = parts(1)
+			count = LineParser.GetColumnCount(CStr(FormatCustomListBox.SelectedItem), StringTable2.GetText(171779), parts)
+			FormatCustomTextBox.Text = parts(1)
 		End If
 	End Sub
 
-	Private Sub OnSelectionChanged(ByVal d As Object, ByVal e As System.EventArgs)
-		If lvwDateList.SelectedIndices IsNot Nothing Then
+	Private Sub OnSelectionChanged(ByVal d As Object, ByVal e As System.EventArgs) Handles ListView_FormatDate.SelectedIndexChanged
+		If ListView_FormatDate.SelectedIndices IsNot Nothing Then
 			' Descriptions are shown only for a single selected row.
-			If lvwDateList.SelectedIndices.Count = 1 Then
+			If ListView_FormatDate.SelectedIndices.Count = 1 Then
 				Dim firstText, secondText As String
 				' List positions 1 to 3 match the sample sets filled by PopulateSampleDates(1..3).
 				' Fixed descriptions cover the first rows, and other rows show their own text.
-				If lstDataTypeFormat.SelectedIndex = 1 Then
+				If FormatCategoryListBox.SelectedIndex = 1 Then
 					firstText = StringTable2.GetText(171782)
 					secondText = StringTable2.GetText(2547)
-					If lvwDateList.SelectedIndices(0) = 0 Then
-						lblDesFormat.Text = firstText
-					ElseIf lvwDateList.SelectedIndices(0) = 1 Then
-						lblDesFormat.Text = secondText
+					If ListView_FormatDate.SelectedIndices(0) = 0 Then
+						LabelNC7.Text = firstText
+					ElseIf ListView_FormatDate.SelectedIndices(0) = 1 Then
+						LabelNC7.Text = secondText
 					Else
-						lblDesFormat.Text = lvwDateList.SelectedItems(0).Text
+						LabelNC7.Text = ListView_FormatDate.SelectedItems(0).Text
 					End If
-				ElseIf lstDataTypeFormat.SelectedIndex = 2 Then
+				ElseIf FormatCategoryListBox.SelectedIndex = 2 Then
 					firstText = StringTable2.GetText(171785)
 					secondText = StringTable2.GetText(171788)
-					If lvwDateList.SelectedIndices(0) = 0 Then
-						lblDesFormat.Text = firstText
-					ElseIf lvwDateList.SelectedIndices(0) = 1 Then
-						lblDesFormat.Text = secondText
+					If ListView_FormatDate.SelectedIndices(0) = 0 Then
+						LabelNC7.Text = firstText
+					ElseIf ListView_FormatDate.SelectedIndices(0) = 1 Then
+						LabelNC7.Text = secondText
 					Else
-						lblDesFormat.Text = lvwDateList.SelectedItems(0).Text
+						LabelNC7.Text = ListView_FormatDate.SelectedItems(0).Text
 					End If
-				ElseIf lstDataTypeFormat.SelectedIndex = 3 Then
-					If lvwDateList.SelectedIndices(0) = 0 Then
-						lblDesFormat.Text = StringTable2.GetText(171791)
-					ElseIf lvwDateList.SelectedIndices(0) = 1 Then
-						lblDesFormat.Text = StringTable2.GetText(171794)
-					ElseIf lvwDateList.SelectedIndices(0) = 2 Then
-						lblDesFormat.Text = StringTable2.GetText(171797)
-					ElseIf lvwDateList.SelectedIndices(0) = 3 Then
-						lblDesFormat.Text = StringTable2.GetText(171800)
+				ElseIf FormatCategoryListBox.SelectedIndex = 3 Then
+					If ListView_FormatDate.SelectedIndices(0) = 0 Then
+						LabelNC7.Text = StringTable2.GetText(171791)
+					ElseIf ListView_FormatDate.SelectedIndices(0) = 1 Then
+						LabelNC7.Text = StringTable2.GetText(171794)
+					ElseIf ListView_FormatDate.SelectedIndices(0) = 2 Then
+						LabelNC7.Text = StringTable2.GetText(171797)
+					ElseIf ListView_FormatDate.SelectedIndices(0) = 3 Then
+						LabelNC7.Text = StringTable2.GetText(171800)
 					Else
-						lblDesFormat.Text = lvwDateList.SelectedItems(0).Text
+						LabelNC7.Text = ListView_FormatDate.SelectedItems(0).Text
 					End If
 				End If
 				RefreshFormatPreview()
@@ -213,24 +222,24 @@ Partial Public NotInheritable Class DataTypeFormatFrm
 	Private Sub PopulateOptions(ByVal d As Integer)
 		' The order of items here sets the case numbers used in UpdateControlLayout and
 		' OnSelectionChanged. Reordering them breaks those matches.
-		lstDataTypeFormat.Items.Clear()
+		FormatCategoryListBox.Items.Clear()
 		Select Case d
 			Case 0 'numeric
-				lstDataTypeFormat.Items.Add(StringTable2.GetText(24269))
-				lstDataTypeFormat.Items.Add(StringTable2.GetText(132565))
-				lstDataTypeFormat.Items.Add(StringTable2.GetText(171854))
-				lstDataTypeFormat.Items.Add(StringTable2.GetText(171871))
-				lstDataTypeFormat.Items.Add(StringTable2.GetText(171892))
-				lstDataTypeFormat.Items.Add(StringTable2.GetText(171913))
-				lstDataTypeFormat.Items.Add(StringTable2.GetText(63822))
+				FormatCategoryListBox.Items.Add(StringTable2.GetText(24269))
+				FormatCategoryListBox.Items.Add(StringTable2.GetText(132565))
+				FormatCategoryListBox.Items.Add(StringTable2.GetText(171854))
+				FormatCategoryListBox.Items.Add(StringTable2.GetText(171871))
+				FormatCategoryListBox.Items.Add(StringTable2.GetText(171892))
+				FormatCategoryListBox.Items.Add(StringTable2.GetText(171913))
+				FormatCategoryListBox.Items.Add(StringTable2.GetText(63822))
 			Case 1
-				lstDataTypeFormat.Items.Add(StringTable2.GetText(24269))
+				FormatCategoryListBox.Items.Add(StringTable2.GetText(24269))
 			Case 2 'datetime
-				lstDataTypeFormat.Items.Add(StringTable2.GetText(24269))
-				lstDataTypeFormat.Items.Add(StringTable2.GetText(171928))
-				lstDataTypeFormat.Items.Add(StringTable2.GetText(171937))
-				lstDataTypeFormat.Items.Add(StringTable2.GetText(171946))
-				lstDataTypeFormat.Items.Add(StringTable2.GetText(63822))
+				FormatCategoryListBox.Items.Add(StringTable2.GetText(24269))
+				FormatCategoryListBox.Items.Add(StringTable2.GetText(171928))
+				FormatCategoryListBox.Items.Add(StringTable2.GetText(171937))
+				FormatCategoryListBox.Items.Add(StringTable2.GetText(171946))
+				FormatCategoryListBox.Items.Add(StringTable2.GetText(63822))
 		End Select
 	End Sub
 End Class

@@ -23,7 +23,7 @@ Partial Public NotInheritable Class DataTypeFormatFrm
         Dim DatePosColor As System.Drawing.Color
 
         Try
-            If rbNumeric.Checked Then
+            If DataTypeRB_General.Checked Then
                 'Num Format
                 PosColor = System.Drawing.Color.Black
                 ' All three sample colours start black before ResolveConditionalFormat receives
@@ -31,23 +31,23 @@ Partial Public NotInheritable Class DataTypeFormatFrm
                 NegColor = PosColor
                 ZeroColor = PosColor
 
-                lblValue.Visible = True
-                lblValueExample.Visible = True
-                lblNumExampleLabel.Visible = True
-                lblNumExample.Visible = True
-                lblNeg.Visible = True
-                lblNegExample.Visible = True
-                lblZero.Visible = True
-                lblZeroExample.Visible = True
+                LabelNC13.Visible = True
+                SampleNumberLabel.Visible = True
+                LabelNC15.Visible = True
+                SamplePositiveLabel.Visible = True
+                LabelNC16.Visible = True
+                SampleNegativeLabel.Visible = True
+                LabelNC19.Visible = True
+                SampleZeroLabel.Visible = True
 
-                lblNumExampleLabel.Text = StringTable2.GetText(169437)
+                LabelNC15.Text = StringTable2.GetText(169437)
                 ' The example row sits 21 pixels below the zero row. Text mode moves it up to the
                 ' value row and date mode to the negative row, because the rows in between are
                 ' hidden there.
-                lblEx.Top = lblZero.Top + 21
-                lblExExample.Top = lblEx.Top
+                LabelNC6.Top = LabelNC19.Top + 21
+                SampleTextLabel.Top = LabelNC6.Top
 
-                Select Case DefaultDisplayFormatLst.SelectedIndex
+                Select Case FormatCategoryListBox.SelectedIndex
                     Case 0
                         'Alphas
                         PosVal = 12345.678901234567
@@ -57,7 +57,7 @@ Partial Public NotInheritable Class DataTypeFormatFrm
                         'Integer
                         PosVal = 12345.678901234567
                         NegVal = 0.98765432
-                        fmtSTR = AddIntegerPart(ThousandSepCB.Checked) + AddDecimalPart()
+                        fmtSTR = AddIntegerPart(FormatThousandsCB.Checked) + AddDecimalPart()
                         AddNegativePart(fmtSTR)
                     Case 2
                         'Currency
@@ -85,11 +85,11 @@ Partial Public NotInheritable Class DataTypeFormatFrm
                         fmtSTR = AddSpecialFormat()
                         ' This mode has no negative sample. The label is made visible again at the
                         ' top of the next numeric refresh.
-                        lblNegExample.Visible = False
+                        SampleNegativeLabel.Visible = False
                     Case 6
                         'Custom
                         PosVal = 12345.678901234567
-                        fmtSTR = txtCustomMask.Text
+                        fmtSTR = FormatCustomTextBox.Text
                 End Select
 
                 ' The mask must be parsed into FormatInfo before any sample is resolved, since all
@@ -113,82 +113,82 @@ Partial Public NotInheritable Class DataTypeFormatFrm
                 If UCase(ZeroText) = StringTable2.GetText(171976) Or ZeroText = "" Then
                     ZeroText = StringTable2.GetText(171991)
                 End If
-                lblNumExample.ForeColor = PosColor
-                lblNumExample.Text = Format(PosVal, PosText)
+                SamplePositiveLabel.ForeColor = PosColor
+                SamplePositiveLabel.Text = Format(PosVal, PosText)
 
-                lblNegExample.ForeColor = NegColor
+                SampleNegativeLabel.ForeColor = NegColor
                 ' The negative sample is the negated positive value, so all three previews show
                 ' the same magnitude.
-                lblNegExample.Text = Format(-PosVal, NegText) '-PositiveVal
+                SampleNegativeLabel.Text = Format(-PosVal, NegText) '-PositiveVal
 
-                lblZeroExample.ForeColor = ZeroColor
-                lblZeroExample.Text = Format(0.0, ZeroText)
+                SampleZeroLabel.ForeColor = ZeroColor
+                SampleZeroLabel.Text = Format(0.0, ZeroText)
 
-                lblExExample.ForeColor = FormatInfo.DefaultColor
-                lblValueExample.Text = CStr(PosVal)
+                SampleTextLabel.ForeColor = FormatInfo.DefaultColor
+                SampleNumberLabel.Text = CStr(PosVal)
                 ' The quick-pick buttons are only refreshed for list entries 0 to 4. Special and
                 ' custom leave their captions unchanged.
-                If DefaultDisplayFormatLst.SelectedIndex <= 4 Then
-                    cmdNumThou.Text = Format(1234.5678901234567, StringTable2.GetText(171998) & PosText)
-                    cmdNumCurr.Text = Format(1234.5678901234567, StringTable2.GetText(37187) & PosText & StringTable2.GetText(36886))
-                    cmdNumPmt.Text = Format(1234.5678901234567, StringTable2.GetText(171998) & PosText)
-                    cmdNumPct.Text = Format(1234.5678901234567, StringTable2.GetText(37187) & PosText & StringTable2.GetText(36886))
+                If FormatCategoryListBox.SelectedIndex <= 4 Then
+                    FormatNegRB1.Text = Format(1234.5678901234567, StringTable2.GetText(171998) & PosText)
+                    FormatNegRB2.Text = Format(1234.5678901234567, StringTable2.GetText(37187) & PosText & StringTable2.GetText(36886))
+                    FormatNegRB3.Text = Format(1234.5678901234567, StringTable2.GetText(171998) & PosText)
+                    FormatNegRB4.Text = Format(1234.5678901234567, StringTable2.GetText(37187) & PosText & StringTable2.GetText(36886))
                 End If
-            ElseIf rbTxt.Checked Then
+            ElseIf DataTypeRB_Text.Checked Then
                 fmtSTR = StringTable2.GetText(24269)
 
                 'do turnoffs 
-                lblValue.Visible = False
-                lblValueExample.Visible = False
-                lblNumExampleLabel.Visible = False
-                lblNumExample.Visible = False
-                lblNeg.Visible = False
-                lblNegExample.Visible = False
-                lblZero.Visible = False
-                lblZeroExample.Visible = False
+                LabelNC13.Visible = False
+                SampleNumberLabel.Visible = False
+                LabelNC15.Visible = False
+                SamplePositiveLabel.Visible = False
+                LabelNC16.Visible = False
+                SampleNegativeLabel.Visible = False
+                LabelNC19.Visible = False
+                SampleZeroLabel.Visible = False
 
                 ' With every numeric row hidden, the example row takes the value row's place.
-                lblEx.Top = lblValue.Top
-                lblExExample.Top = lblEx.Top
-            ElseIf rbTD.Checked Then
+                LabelNC6.Top = LabelNC13.Top
+                SampleTextLabel.Top = LabelNC6.Top
+            ElseIf DataTypeRB_Date.Checked Then
                 'do date or time
                 DatePosColor = System.Drawing.Color.Black
                 ' A fixed sample date and time keeps the preview the same on every refresh.
                 DateVal = New Date(2002, 5, 22, 7, 32, 15)
 
 
-                lblValue.Visible = True
-                lblValueExample.Visible = True
-                lblNumExampleLabel.Visible = True
-                lblNumExample.Visible = True
-                lblNeg.Visible = False
-                lblNegExample.Visible = False
-                lblZero.Visible = False
-                lblZeroExample.Visible = False
+                LabelNC13.Visible = True
+                SampleNumberLabel.Visible = True
+                LabelNC15.Visible = True
+                SamplePositiveLabel.Visible = True
+                LabelNC16.Visible = False
+                SampleNegativeLabel.Visible = False
+                LabelNC19.Visible = False
+                SampleZeroLabel.Visible = False
 
-                lblNumExampleLabel.Text = StringTable2.GetText(172001)
-                lblEx.Top = lblNeg.Top
-                lblExExample.Top = lblEx.Top
-                lblValueExample.Text = Format(DateVal, StringTable2.GetText(171794))
+                LabelNC15.Text = StringTable2.GetText(172001)
+                LabelNC6.Top = LabelNC16.Top
+                SampleTextLabel.Top = LabelNC6.Top
+                SampleNumberLabel.Text = Format(DateVal, StringTable2.GetText(171794))
 
 
-                Select Case DefaultDisplayFormatLst.SelectedIndex
+                Select Case FormatCategoryListBox.SelectedIndex
                     Case 0
                         'Alpha
                         fmtSTR = StringTable2.GetText(24269)
-                        lblNumExample.Text = Format(DateVal, StringTable2.GetText(171782))
+                        SamplePositiveLabel.Text = Format(DateVal, StringTable2.GetText(171782))
                     Case 1
                         'Short Date
-                        fmtSTR = lblExample.Text
+                        fmtSTR = FormatNewLabel.Text
                     Case 2
                         'Medium
-                        fmtSTR = lblExample.Text
+                        fmtSTR = FormatNewLabel.Text
                     Case 3
                         'Long
-                        fmtSTR = lblExample.Text
+                        fmtSTR = FormatNewLabel.Text
                     Case 4
                         'Special
-                        fmtSTR = txtCustomMask.Text
+                        fmtSTR = FormatCustomTextBox.Text
                 End Select
 
                 Dim FormatDateTime As ValueModule.DateFormatStyle
@@ -200,13 +200,13 @@ Partial Public NotInheritable Class DataTypeFormatFrm
                 If PosDateString = StringTable2.GetText(24269) Then
                     PosDateString = StringTable2.GetText(171782)
                 End If
-                lblNumExample.Text = Format(DateVal, PosDateString)
+                SamplePositiveLabel.Text = Format(DateVal, PosDateString)
 
-                lblNumExample.ForeColor = DatePosColor
-                lblExExample.ForeColor = FormatDateTime.DefaultColor
+                SamplePositiveLabel.ForeColor = DatePosColor
+                SampleTextLabel.ForeColor = FormatDateTime.DefaultColor
             End If
             ' Every branch ends by showing the mask it used here.
-            lblExample.Text = fmtSTR
+            FormatNewLabel.Text = fmtSTR
         Catch ex As Exception
 
         End Try

@@ -49,7 +49,7 @@ Partial Public NotInheritable Class DataTypeFormatFrm
                     Test = LineParser.GetColumnCount(FormatStr, StringTable2.GetText(76844), SubStr)
                     If Test > 2 Then
                         FormatCode = 6
-                        FormatCodeBox.Text = _varInfo.Format
+                        FormatCustomTextBox.Text = _varInfo.Format
                     Else
                         ' The tests run in this order and the first hit wins. Symbol and marker
                         ' checks come before user lists, user lists before decimal and delimiter
@@ -64,7 +64,7 @@ Partial Public NotInheritable Class DataTypeFormatFrm
                             FormatCode = 4
                         Else
                             'Is it in a UserList
-                            For Each TempItem In UserLists.Items
+                            For Each TempItem In FormatSpecialListView.Items
                                 ' Matching happens before the marker text is stripped below, so
                                 ' the whole trimmed format, including any second section, must
                                 ' equal the list text after StripSymbols.
@@ -82,10 +82,10 @@ Partial Public NotInheritable Class DataTypeFormatFrm
                                 If InStr(SubStr(1), StringTable2.GetText(5584)) <> 0 Then
                                     FormatCode = 1
                                 End If
-                                For Each DelimItem As Object In DelimStr.Items
+                                For Each DelimItem As Object In FormatCurrencySymBox.Items
                                     If InStr(SubStr(1), CStr(DelimItem)) <> 0 Then
                                         DelimCh = CStr(DelimItem)
-                                        DelimStr.SelectedItem = DelimItem
+                                        FormatCurrencySymBox.SelectedItem = DelimItem
                                         FormatCode = 2
                                         ' The scan stops at the first matching delimiter unless it
                                         ' is item 172031. That item keeps looking, so a later
@@ -152,23 +152,23 @@ Partial Public NotInheritable Class DataTypeFormatFrm
                                 ' format.
                                 If FormatStr = NewFormat Then
                                     If IntegerFlag Then
-                                        IntegerPartCheck.Checked = True
+                                        FormatThousandsCB.Checked = True
                                     End If
                                     If MarkFlag Then
                                         If WrapFlag Then
-                                            MarkedWrappedRadio.Checked = True
+                                            FormatNegRB4.Checked = True
                                         Else
-                                            MarkedPlainRadio.Checked = True
+                                            FormatNegRB3.Checked = True
                                         End If
                                     ElseIf WrapFlag Then
-                                        UnmarkedWrappedRadio.Checked = True
+                                        FormatNegRB2.Checked = True
                                     Else
-                                        UnmarkedPlainRadio.Checked = True
+                                        FormatNegRB1.Checked = True
                                     End If
-                                    HexBox.Value = SubCount2
+                                    FormatDecimalPlacesBox.Value = SubCount2
                                 Else
                                     FormatCode = 6
-                                    FormatCodeBox.Text = _varInfo.Format
+                                    FormatCustomTextBox.Text = _varInfo.Format
                                 End If
 
                             Case 2
@@ -224,15 +224,15 @@ Partial Public NotInheritable Class DataTypeFormatFrm
                                 End If
 
                                 If FormatStr = NewFormat Then
-                                    If SameByOther Then DelimCh1.Checked = True
+                                    If SameByOther Then FormatCurrencySpaceCB.Checked = True
                                     If TempFlag Then
-                                        Me.MDYYMD.Checked = True
+                                        Me.FormatCurrencyAfterRB.Checked = True
                                     Else
-                                        Me.MDYMDY.Checked = True
+                                        Me.FormatCurrencyBeforeRB.Checked = True
                                     End If
 
                                     'Based on the DelimCh, set the nested lists
-                                    For Each DelimItem2 As Object In DelimStr.Items
+                                    For Each DelimItem2 As Object In FormatCurrencySymBox.Items
                                         If InStr(SubStr(1), CStr(DelimItem2)) <> 0 Then
                                             DelimCh = CStr(DelimItem2)
                                             FormatCode = 2
@@ -242,26 +242,26 @@ Partial Public NotInheritable Class DataTypeFormatFrm
 
                                     If MarkFlag Then
                                         If WrapFlag Then
-                                            MarkedWrappedRadio.Checked = True
+                                            FormatNegRB4.Checked = True
                                         Else
-                                            MarkedPlainRadio.Checked = True
+                                            FormatNegRB3.Checked = True
                                         End If
                                     ElseIf WrapFlag Then
-                                        UnmarkedWrappedRadio.Checked = True
+                                        FormatNegRB2.Checked = True
                                     Else
-                                        UnmarkedPlainRadio.Checked = True
+                                        FormatNegRB1.Checked = True
                                     End If
 
-                                    HexBox.Value = SubCount2
+                                    FormatDecimalPlacesBox.Value = SubCount2
                                 Else
                                     FormatCode = 6
-                                    FormatCodeBox.Text = _varInfo.Format
+                                    FormatCustomTextBox.Text = _varInfo.Format
                                 End If
 
                             Case 3
                                 If InStr(SubStr(1), StringTable2.GetText(172075)) <> 0 Then
                                     ' The alternative symbol is tested first. When present, it is
-                                    ' the one removed and appended again, and MMMDYY is checked.
+                                    ' the one removed and appended again, and FormatPercentSpaceCB is checked.
                                     UseAltSymbol = True
                                     SymbolStr = StringTable2.GetText(172075)
                                 Else
@@ -294,31 +294,31 @@ Partial Public NotInheritable Class DataTypeFormatFrm
 
                                 If FormatStr = NewFormat Then
                                     If UseAltSymbol Then
-                                        Me.MMMDYY.Checked = True
+                                        Me.FormatPercentSpaceCB.Checked = True
                                     End If
 
                                     If MarkFlag Then
                                         If WrapFlag Then
-                                            MarkedWrappedRadio.Checked = True
+                                            FormatNegRB4.Checked = True
                                         Else
-                                            MarkedPlainRadio.Checked = True
+                                            FormatNegRB3.Checked = True
                                         End If
                                     ElseIf WrapFlag Then
-                                        UnmarkedWrappedRadio.Checked = True
+                                        FormatNegRB2.Checked = True
                                     Else
-                                        UnmarkedPlainRadio.Checked = True
+                                        FormatNegRB1.Checked = True
                                     End If
 
-                                    HexBox.Value = SubCount2
+                                    FormatDecimalPlacesBox.Value = SubCount2
                                 Else
                                     FormatCode = 6
-                                    FormatCodeBox.Text = _varInfo.Format
+                                    FormatCustomTextBox.Text = _varInfo.Format
                                 End If
 
                             Case 4
                                 If InStr(SubStr(1), StringTable2.GetText(172080)) <> 0 Then
                                     ' The alternative marker is tested first. When present, it is
-                                    ' the one removed and appended again, and MMMDD is checked.
+                                    ' the one removed and appended again, and FormatScientificCharCB is checked.
                                     UseAltMarker = True
                                     MarkerStr = StringTable2.GetText(172080)
                                 Else
@@ -351,48 +351,48 @@ Partial Public NotInheritable Class DataTypeFormatFrm
 
                                 If FormatStr = NewFormat Then
                                     If UseAltMarker Then
-                                        Me.MMMDD.Checked = True
+                                        Me.FormatScientificCharCB.Checked = True
                                     End If
 
                                     If MarkFlag Then
                                         If WrapFlag Then
-                                            MarkedWrappedRadio.Checked = True
+                                            FormatNegRB4.Checked = True
                                         Else
-                                            MarkedPlainRadio.Checked = True
+                                            FormatNegRB3.Checked = True
                                         End If
                                     ElseIf WrapFlag Then
-                                        UnmarkedWrappedRadio.Checked = True
+                                        FormatNegRB2.Checked = True
                                     Else
-                                        UnmarkedPlainRadio.Checked = True
+                                        FormatNegRB1.Checked = True
                                     End If
 
-                                    HexBox.Value = SubCount2
+                                    FormatDecimalPlacesBox.Value = SubCount2
                                 Else
                                     FormatCode = 6
-                                    FormatCodeBox.Text = _varInfo.Format
+                                    FormatCustomTextBox.Text = _varInfo.Format
                                 End If
 
                             Case 5
                                 ' UserPtr is the row found in the user-list scan above; code 5 is
                                 ' only ever set together with it.
-                                UserLists.Items(UserPtr).Selected = True
-                                UserLists.Items(UserPtr).Focused = True
-                                AppHelpers.ListViewSelected(UserPtr, UserLists)
+                                FormatSpecialListView.Items(UserPtr).Selected = True
+                                FormatSpecialListView.Items(UserPtr).Focused = True
+                                AppHelpers.ListViewSelected(UserPtr, FormatSpecialListView)
 
                             Case 6
-                                FormatCodeBox.Text = _varInfo.Format
+                                FormatCustomTextBox.Text = _varInfo.Format
                         End Select
                     End If
 
-                    ' FormatCode doubles as the index into DateFormatListBox, so its entries must
+                    ' FormatCode doubles as the index into FormatCategoryListBox, so its entries must
                     ' follow the order of codes 0 to 6 for this data kind.
-                    DateFormatListBox.SelectedIndex = FormatCode
-                    ' A custom format that equals one of TimeFormatBox's entries also selects that
+                    FormatCategoryListBox.SelectedIndex = FormatCode
+                    ' A custom format that equals one of FormatCustomListBox's entries also selects that
                     ' entry.
                     If FormatCode = 6 Then
-                        For Each FormatItem As Object In TimeFormatBox.Items
-                            If FormatCodeBox.Text = FormatItem Then
-                                TimeFormatBox.SelectedItem = FormatItem
+                        For Each FormatItem As Object In FormatCustomListBox.Items
+                            If FormatCustomTextBox.Text = FormatItem Then
+                                FormatCustomListBox.SelectedItem = FormatItem
                                 Exit For
                             End If
                         Next
@@ -404,7 +404,7 @@ Partial Public NotInheritable Class DataTypeFormatFrm
                 Case ValueModule.DataKind.Date2
                     If UCase(FormatStr) = StringTable2.GetText(171976) Or FormatStr = "" Then
                         FormatCode = 0
-                        ' ListBoxIndex -1 means no DateTimeFormatList row is selected; only code 0
+                        ' ListBoxIndex -1 means no ListView_FormatDate row is selected; only code 0
                         ' uses it.
                         ListBoxIndex = -1
                         FormatFound = True
@@ -442,15 +442,15 @@ Partial Public NotInheritable Class DataTypeFormatFrm
                         FormatFound = True
                     End If
 
-                    ' Each pass refills DateTimeFormatList with the sample rows for group 1, 2 or
+                    ' Each pass refills ListView_FormatDate with the sample rows for group 1, 2 or
                     ' 3, and Index counts those rows. Leaving the outer loop on a match keeps the
                     ' matched group's rows in the list for the selection below. With no match, the
                     ' list is left holding group 3.
                     If Not FormatFound Then
                         For ItemIndex = 1 To 3
                             Index = 0
-                            FormatHelpers.PopulateSampleDates(ItemIndex, DateTimeFormatList)
-                            For Each CheckItem As Object In DateTimeFormatList.Items
+                            FormatHelpers.PopulateSampleDates(ItemIndex, ListView_FormatDate)
+                            For Each CheckItem As Object In ListView_FormatDate.Items
                                 ' Each row is compared by reading the property named by text 45174
                                 ' through late binding.
                                 If CallByName(CheckItem, StringTable2.GetText(45174), CallType.Get) = FormatStr Then
@@ -466,24 +466,24 @@ Partial Public NotInheritable Class DataTypeFormatFrm
                     End If
 
                     If FormatFound Then
-                        DateFormatListBox.SelectedIndex = FormatCode
+                        FormatCategoryListBox.SelectedIndex = FormatCode
                         If ListBoxIndex >= 0 Then
-                            ' This assumes DateTimeFormatList holds more than ListBoxIndex rows at
+                            ' This assumes ListView_FormatDate holds more than ListBoxIndex rows at
                             ' this point. Otherwise the indexer throws and the Catch resets the
                             ' choice to index 0.
-                            DateTimeFormatList.Items(ListBoxIndex).Selected = True
-                            DateTimeFormatList.Items(ListBoxIndex).Focused = True
-                            AppHelpers.ListViewSelected(ListBoxIndex, DateTimeFormatList)
+                            ListView_FormatDate.Items(ListBoxIndex).Selected = True
+                            ListView_FormatDate.Items(ListBoxIndex).Focused = True
+                            AppHelpers.ListViewSelected(ListBoxIndex, ListView_FormatDate)
                         End If
                     Else
                         ' For dates, custom is index 4 rather than 6. Here the box gets the
                         ' trimmed text, whereas the number branch shows the untrimmed stored
                         ' value.
-                        DateFormatListBox.SelectedIndex = 4
-                        FormatCodeBox.Text = FormatStr
-                        For Each TimeItem As Object In TimeFormatBox.Items
-                            If FormatCodeBox.Text = TimeItem Then
-                                TimeFormatBox.SelectedItem = TimeItem
+                        FormatCategoryListBox.SelectedIndex = 4
+                        FormatCustomTextBox.Text = FormatStr
+                        For Each TimeItem As Object In FormatCustomListBox.Items
+                            If FormatCustomTextBox.Text = TimeItem Then
+                                FormatCustomListBox.SelectedItem = TimeItem
                                 Exit For
                             End If
                         Next
@@ -492,7 +492,7 @@ Partial Public NotInheritable Class DataTypeFormatFrm
         Catch ex As Exception
             ' Control changes made before the failure stay in place; only the format type list is
             ' reset to its first entry.
-            DateFormatListBox.SelectedIndex = 0
+            FormatCategoryListBox.SelectedIndex = 0
         End Try
     End Sub
 

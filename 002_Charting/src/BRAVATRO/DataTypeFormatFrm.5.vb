@@ -20,11 +20,11 @@ Namespace BRAVATRO
             Dim VarInfoChanged As Boolean
 
             'Get the data type
-            If RB_Numeric.Checked Then
+            If DataTypeRB_General.Checked Then
                 NewVarInfo.DataType = ValueModule.DataKind.Ascending2
-            ElseIf RB_Text.Checked Then
+            ElseIf DataTypeRB_Text.Checked Then
                 NewVarInfo.DataType = ValueModule.DataKind.Text2
-            ElseIf RB_Date.Checked Then
+            ElseIf DataTypeRB_Date.Checked Then
                 NewVarInfo.DataType = ValueModule.DataKind.Date2
             End If
 
@@ -32,7 +32,7 @@ Namespace BRAVATRO
             If NewVarInfo.DataType <> _varInfo.DataType Then VarInfoChanged = True
 
             'Get the format
-            NewVarInfo.Format = Trim(Label_NewFormat.Text)
+            NewVarInfo.Format = Trim(FormatNewLabel.Text)
 
             ' A format equal to NotApplicable, in any letter case, is stored as an empty format,
             ' so it matches an empty stored format.
@@ -63,12 +63,12 @@ Namespace BRAVATRO
             'based on the radio button selection
 
             'Red with and without Minus Sign supressed
-            If RB_RedWithSign.Checked Then
-            ElseIf RB_Red.Checked Then
+            If FormatNegRB1.Checked Then
+            ElseIf FormatNegRB3.Checked Then
                 F = F & "" & F & ""
-            ElseIf RB_ParenTwoDec.Checked Then
+            ElseIf FormatNegRB2.Checked Then
                 F = F & "(" & F
-            ElseIf RB_Parentheses.Checked Then
+            ElseIf FormatNegRB4.Checked Then
                 F = F & "" & F & ""
             End If
         End Sub
@@ -76,7 +76,7 @@ Namespace BRAVATRO
         Public Sub AddCurrencySym(ByRef F As String)
             Dim CurrSym, Space As String
 
-            CurrSym = CStr(CB_Currency.SelectedItem)
+            CurrSym = CStr(FormatCurrencySymBox.SelectedItem)
             Space = " "
             ' The "None" item drops both the symbol and the space, so the space checkbox then has
             ' no effect.
@@ -86,8 +86,8 @@ Namespace BRAVATRO
             End If
 
             'Check location selection first
-            If LeftBefore.Checked Then
-                If CheckBox_Space.Checked Then
+            If FormatCurrencyBeforeRB.Checked Then
+                If FormatCurrencySpaceCB.Checked Then
                     ' With "$" and a format of "0.00" this gives "$ 0.00"; placed after, it gives
                     ' "0.00 $".
                     F = CurrSym & Space & F
@@ -95,7 +95,7 @@ Namespace BRAVATRO
                     F = CurrSym & F
                 End If
             Else 'LeftAfter
-                If CheckBox_Space.Checked Then
+                If FormatCurrencySpaceCB.Checked Then
                     F = F & Space & CurrSym
                 Else
                     F = F & CurrSym

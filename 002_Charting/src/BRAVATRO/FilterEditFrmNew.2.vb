@@ -86,7 +86,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
         Me.LoadConditionList()
 
         RichTextHelper.DisableBorderStyles(Me, RichTextHelper.AnchorMode.Default)
-        ToolTipHelper.SetControlTips(Me.ToolTipNC1, Me)
+        ToolTipHelper.SetTooltipsForm(Me.ToolTipNC1, Me)
         _isDirty = True
 
     End Sub

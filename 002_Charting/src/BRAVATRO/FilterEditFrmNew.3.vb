@@ -180,7 +180,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
 
                     ' Sorting first puts equal values next to each other, which the repeat check
                     ' below relies on.
-                    RankUtilities.QSort(varKind, rowLimit, rawValues)
+                    RankUtilities.SortValues(varKind, rowLimit, rawValues)
                     ReDim dataValues(rowLimit)
 
                     For uniqueIndex = 1 To rowLimit
@@ -255,7 +255,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
                                     End If
                                 Next
                                 ReDim selectedValues(listCount)
-                                RankUtilities.QSort(varKind, listCount, parsedList)
+                                RankUtilities.SortValues(varKind, listCount, parsedList)
                                 For sortedIndex = 1 To listCount
                                     If Not parsedList(sortedIndex) Is Nothing Then
                                         If CStr(parsedList(sortedIndex)) <> CStr(parsedList(sortedIndex - 1)) Then
@@ -310,7 +310,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
                             combinedValues(dataCount + appendIndex) = selectedValues(appendIndex)
                         Next appendIndex
 
-                        RankUtilities.QSort(varKind, combinedCount, combinedValues)
+                        RankUtilities.SortValues(varKind, combinedCount, combinedValues)
                         ReDim mergedValues(combinedCount)
 
                         For mergeIndex = 1 To combinedCount

@@ -35,6 +35,15 @@ Public Class HeadingLine
         AutoSize = False
     End Sub
 
+    Public Property LabelText As String
+        Get
+            Return Text
+        End Get
+        Set(ByVal value As String)
+            Text = value
+        End Set
+    End Property
+
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
         MyBase.OnPaint(e)
         Dim x As Integer = If(Text = "", 0, TextRenderer.MeasureText(Text, Font).Width + 4)
