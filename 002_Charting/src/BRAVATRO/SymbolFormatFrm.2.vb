@@ -7,8 +7,6 @@ Namespace BRAVATRO
 Partial Public NotInheritable Class SymbolFormatFrm
     Inherits System.Windows.Forms.Form
 
-    Friend UseSingleBase As Boolean
-    Private _formatButtons() As SplitButton
 
     Private Sub HandleToolStripClick(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim i As Integer
@@ -29,7 +27,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
 
             Select Case CType(sender, ToolStripMenuItem).Name
 
-                Case btnInitializeAll.Name
+                Case Menu_ResetSymbolsDefaults.Name
                     For i = 0 To ReportSettings.LastGraphElementIndex
                         ' Grp follows the loop, so each preview is drawn with SymbolGroups
                         ' pointing at group i. After the loop Grp is left at
@@ -51,7 +49,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                     ' The sample is drawn once, after every group has been replaced.
                     DrawSample()
 
-                Case btnOpenExistingRenlevoScreen.Name
+                Case Menu_LoadSymbols.Name
                     OpenFileDialog1 = New OpenFileDialog()
                     With OpenFileDialog1
                         If UseSingleBase Then
@@ -89,7 +87,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                         End If
                     End With
 
-                Case btnSaveAsNewRenlevoFormatScreen.Name
+                Case Menu_SaveSymbols.Name
                     saveFileDialog1 = New SaveFileDialog()
                     With saveFileDialog1
                         If UseSingleBase Then
@@ -126,7 +124,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                         End If
                     End With
 
-                Case btnInitializeAllFillProperties.Name
+                Case Menu_LoadFactory.Name
                     ' This resets whole symbols, not only their fills. Single-base mode takes the
                     ' default shapes and the other mode the default colors.
                     If UseSingleBase Then
@@ -147,7 +145,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                     Next i
                     DrawSample()
 
-                Case btnOpenExistingRenlevoFillFormatScreen.Name
+                Case Menu_LoadFills.Name
                     OpenFileDialog2 = New OpenFileDialog()
                     With OpenFileDialog2
                         If UseSingleBase Then
@@ -184,7 +182,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                         End If
                     End With
 
-                Case btnSaveAsNewRenlevoFillFormatScreen.Name
+                Case Menu_SaveFills.Name
                     SFD2 = New SaveFileDialog()
                     With SFD2
                         If UseSingleBase Then
@@ -226,18 +224,18 @@ Partial Public NotInheritable Class SymbolFormatFrm
         If CType(sender, RadioButton).Checked Then
             ' All three panels are hidden first, so exactly one stays visible for the chosen
             ' format source.
-            GroupBox2.Visible = False
-            GroupBox3.Visible = False
-            GroupBox4.Visible = False
+            Panel_SingleSymbolFormat.Visible = False
+            Panel_MultipleSymbolFormat.Visible = False
+            Panel_SingleStyleWGroupFills.Visible = False
             Select Case CType(sender, RadioButton).Name
-                Case radSingleBase.Name
-                    GroupBox2.Visible = True
+                Case Radio_SingleSymbol.Name
+                    Panel_SingleSymbolFormat.Visible = True
                     SymbolGroups.FormatSource = Enums._ObjectFormatSource.SingleBase
-                Case radMultiple.Name
-                    GroupBox3.Visible = True
+                Case Radio_MultipleSymbols.Name
+                    Panel_MultipleSymbolFormat.Visible = True
                     SymbolGroups.FormatSource = Enums._ObjectFormatSource.Multiple
-                Case radGroup.Name
-                    GroupBox4.Visible = True
+                Case Radio_SingleStyleWGroupFills.Name
+                    Panel_SingleStyleWGroupFills.Visible = True
                     SymbolGroups.FormatSource = Enums._ObjectFormatSource.Group
             End Select
             DrawSample()

@@ -19,10 +19,6 @@ Partial Public NotInheritable Class SymbolFormatFrm
 
 #Region "VARIABLES"
 
-    Friend _fillGroups As FillGroupsStructure
-
-    Private _displayMode As Integer
-
     Private _handlersWired2 As Boolean
 
 #End Region
@@ -110,111 +106,111 @@ Partial Public NotInheritable Class SymbolFormatFrm
         ' LastSymbolIndex must equal 101. A smaller value fails on assignment, and a larger one
         ' leaves empty slots that the loops over the buttons then dereference.
         ReDim _formatButtons(ReportSettings.LastSymbolIndex)
-        _formatButtons(0) = SymbolButtonDiamond
-        _formatButtons(1) = SymbolButtonTriangleUp
-        _formatButtons(2) = SymbolButtonTriangleDown
-        _formatButtons(3) = SymbolButtonTriangleLeft
-        _formatButtons(4) = SymbolButtonTriangleRight
-        _formatButtons(5) = SymbolButtonTriangleLL
-        _formatButtons(6) = SymbolButtonTriangleLR
-        _formatButtons(7) = SymbolButtonTriangleUL
-        _formatButtons(8) = SymbolButtonTriangleUR
-        _formatButtons(9) = SymbolButtonTriangleDU
-        _formatButtons(10) = SymbolButtonTriangleDD
-        _formatButtons(11) = SymbolButtonTriangleDL
-        _formatButtons(12) = SymbolButtonTriangleDR
-        _formatButtons(13) = SymbolButtonHexagonUToR
-        _formatButtons(14) = SymbolButtonHexagonRToD
-        _formatButtons(15) = SymbolButtonHexagonDToL
-        _formatButtons(16) = SymbolButtonHexagonLToU
-        _formatButtons(17) = SymbolButtonPentagonUToR
-        _formatButtons(18) = SymbolButtonPentagonRToD
-        _formatButtons(19) = SymbolButtonPentagonDToL
-        _formatButtons(20) = SymbolButtonPentagonLToU
-        _formatButtons(21) = SymbolButtonZigTopRight
-        _formatButtons(22) = SymbolButtonZigRightBottom
-        _formatButtons(23) = SymbolButtonZigBottomLeft
-        _formatButtons(24) = SymbolButtonZigLeftTop
-        _formatButtons(25) = SymbolButtonQuadrantUR
-        _formatButtons(26) = SymbolButtonQuadrantLR
-        _formatButtons(27) = SymbolButtonQuadrantLL
-        _formatButtons(28) = SymbolButtonQuadrantUL
-        _formatButtons(29) = SymbolButtonQuadrantOverlapR
-        _formatButtons(30) = SymbolButtonQuadrantOverlapD
-        _formatButtons(31) = SymbolButtonQuadrantOverlapL
-        _formatButtons(32) = SymbolButtonQuadrantOverlapU
-        _formatButtons(33) = SymbolButtonQuadrantAxisU
-        _formatButtons(34) = SymbolButtonQuadrantAxisR
-        _formatButtons(35) = SymbolButtonQuadrantAxisD
-        _formatButtons(36) = SymbolButtonQuadrantAxisL
-        _formatButtons(37) = SymbolButtonHalfURased
-        _formatButtons(38) = SymbolButtonHalfRRased
-        _formatButtons(39) = SymbolButtonHalfDRased
-        _formatButtons(40) = SymbolButtonHalfLRased
-        _formatButtons(41) = SymbolButtonHalfUrasedAlt
-        _formatButtons(42) = SymbolButtonHalfRrasedAlt
-        _formatButtons(43) = SymbolButtonHalfDrasedAlt
-        _formatButtons(44) = SymbolButtonHalfLrasedAlt
-        _formatButtons(45) = SymbolButtonVertWire
-        _formatButtons(46) = SymbolButtonHorzWire
-        _formatButtons(47) = SymbolButtonVertRimmedArrowUpRound
-        _formatButtons(48) = SymbolButtonVertRimmedArrowDownRound
-        _formatButtons(49) = SymbolButtonVertRoundRased
-        _formatButtons(50) = SymbolButtonVertRrased
-        _formatButtons(51) = SymbolButtonVertRectRased
-        _formatButtons(52) = SymbolButtonVertRsharped
-        _formatButtons(53) = SymbolButtonVertRtriangled
-        _formatButtons(54) = SymbolButtonVertRarrowedDown
-        _formatButtons(55) = SymbolButtonVertRarrowedUp
-        _formatButtons(56) = SymbolButtonVertMinArrowUp
-        _formatButtons(57) = SymbolButtonVertMinArrowDown
-        _formatButtons(58) = SymbolButtonHorzR1rased
-        _formatButtons(59) = SymbolButtonHorzR2rased
-        _formatButtons(60) = SymbolButtonHorzR3rased
-        _formatButtons(61) = SymbolButtonHorzR1rsharped
-        _formatButtons(62) = SymbolButtonHorzR2rsharped
-        _formatButtons(63) = SymbolButtonHorzR3rsharped
-        _formatButtons(64) = SymbolButtonHorzRarrowedLeft
-        _formatButtons(65) = SymbolButtonHorzRarrowedRight
-        _formatButtons(66) = SymbolButtonHorzMarrowedLeft
-        _formatButtons(67) = SymbolButtonHorzMarrowedRight
-        _formatButtons(68) = SymbolButtonXCross
-        _formatButtons(69) = SymbolButtonXCrossRound
-        _formatButtons(70) = SymbolButtonXCrossRounded
-        _formatButtons(71) = SymbolButtonXCrossMinRound
-        _formatButtons(72) = SymbolButtonDiamondRound
-        _formatButtons(73) = SymbolButtonDiamondRounded
-        _formatButtons(74) = SymbolButtonRectVert
-        _formatButtons(75) = SymbolButtonRectHorz
-        _formatButtons(76) = SymbolButtonRectVertRounded
-        _formatButtons(77) = SymbolButtonSquareVert
-        _formatButtons(78) = SymbolButtonSquirc
-        _formatButtons(79) = SymbolButtonPlus
-        _formatButtons(80) = SymbolButtonPlusRound
-        _formatButtons(81) = SymbolButtonPlusRounded
-        _formatButtons(82) = SymbolButtonPlusMinRound
-        _formatButtons(83) = SymbolButtonCirc
-        _formatButtons(84) = SymbolButtonCircDot
-        _formatButtons(85) = SymbolButtonCircX
-        _formatButtons(86) = SymbolButtonCircXCross
-        _formatButtons(87) = SymbolButtonCircPlus
-        _formatButtons(88) = SymbolButtonCircPlusBar
-        _formatButtons(89) = SymbolButtonCurveU
-        _formatButtons(90) = SymbolButtonCurveHarpoonU
-        _formatButtons(91) = SymbolButtonCurveR
-        _formatButtons(92) = SymbolButtonCurveHarpoonR
-        _formatButtons(93) = SymbolButtonCurveD
-        _formatButtons(94) = SymbolButtonCurveHarpoonD
-        _formatButtons(95) = SymbolButtonCurveL
-        _formatButtons(96) = SymbolButtonCurveHarpoonL
-        _formatButtons(97) = SymbolButtonBarL
-        _formatButtons(98) = SymbolButtonBarU
-        _formatButtons(99) = SymbolButtonBarR
-        _formatButtons(100) = SymbolButtonBarD
-        _formatButtons(101) = SymbolButtonPolygon3
+        _formatButtons(0) = Btn_Sym0
+        _formatButtons(1) = Btn_Sym1
+        _formatButtons(2) = Btn_Sym2
+        _formatButtons(3) = Btn_Sym3
+        _formatButtons(4) = Btn_Sym4
+        _formatButtons(5) = Btn_Sym5
+        _formatButtons(6) = Btn_Sym6
+        _formatButtons(7) = Btn_Sym7
+        _formatButtons(8) = Btn_Sym8
+        _formatButtons(9) = Btn_Sym9
+        _formatButtons(10) = Btn_Sym10
+        _formatButtons(11) = Btn_Sym11
+        _formatButtons(12) = Btn_Sym12
+        _formatButtons(13) = Btn_Sym13
+        _formatButtons(14) = Btn_Sym14
+        _formatButtons(15) = Btn_Sym15
+        _formatButtons(16) = Btn_Sym16
+        _formatButtons(17) = Btn_Sym17
+        _formatButtons(18) = Btn_Sym18
+        _formatButtons(19) = Btn_Sym19
+        _formatButtons(20) = Btn_Sym20
+        _formatButtons(21) = Btn_Sym21
+        _formatButtons(22) = Btn_Sym22
+        _formatButtons(23) = Btn_Sym23
+        _formatButtons(24) = Btn_Sym24
+        _formatButtons(25) = Btn_Sym25
+        _formatButtons(26) = Btn_Sym26
+        _formatButtons(27) = Btn_Sym27
+        _formatButtons(28) = Btn_Sym28
+        _formatButtons(29) = Btn_Sym29
+        _formatButtons(30) = Btn_Sym30
+        _formatButtons(31) = Btn_Sym31
+        _formatButtons(32) = Btn_Sym32
+        _formatButtons(33) = Btn_Sym33
+        _formatButtons(34) = Btn_Sym34
+        _formatButtons(35) = Btn_Sym35
+        _formatButtons(36) = Btn_Sym36
+        _formatButtons(37) = Btn_Sym37
+        _formatButtons(38) = Btn_Sym38
+        _formatButtons(39) = Btn_Sym39
+        _formatButtons(40) = Btn_Sym40
+        _formatButtons(41) = Btn_Sym41
+        _formatButtons(42) = Btn_Sym42
+        _formatButtons(43) = Btn_Sym43
+        _formatButtons(44) = Btn_Sym44
+        _formatButtons(45) = Btn_Sym45
+        _formatButtons(46) = Btn_Sym46
+        _formatButtons(47) = Btn_Sym47
+        _formatButtons(48) = Btn_Sym48
+        _formatButtons(49) = Btn_Sym49
+        _formatButtons(50) = Btn_Sym50
+        _formatButtons(51) = Btn_Sym51
+        _formatButtons(52) = Btn_Sym52
+        _formatButtons(53) = Btn_Sym53
+        _formatButtons(54) = Btn_Sym54
+        _formatButtons(55) = Btn_Sym55
+        _formatButtons(56) = Btn_Sym56
+        _formatButtons(57) = Btn_Sym57
+        _formatButtons(58) = Btn_Sym58
+        _formatButtons(59) = Btn_Sym59
+        _formatButtons(60) = Btn_Sym60
+        _formatButtons(61) = Btn_Sym61
+        _formatButtons(62) = Btn_Sym62
+        _formatButtons(63) = Btn_Sym63
+        _formatButtons(64) = Btn_Sym64
+        _formatButtons(65) = Btn_Sym65
+        _formatButtons(66) = Btn_Sym66
+        _formatButtons(67) = Btn_Sym67
+        _formatButtons(68) = Btn_Sym68
+        _formatButtons(69) = Btn_Sym69
+        _formatButtons(70) = Btn_Sym70
+        _formatButtons(71) = Btn_Sym71
+        _formatButtons(72) = Btn_Sym72
+        _formatButtons(73) = Btn_Sym73
+        _formatButtons(74) = Btn_Sym74
+        _formatButtons(75) = Btn_Sym75
+        _formatButtons(76) = Btn_Sym76
+        _formatButtons(77) = Btn_Sym77
+        _formatButtons(78) = Btn_Sym78
+        _formatButtons(79) = Btn_Sym79
+        _formatButtons(80) = Btn_Sym80
+        _formatButtons(81) = Btn_Sym81
+        _formatButtons(82) = Btn_Sym82
+        _formatButtons(83) = Btn_Sym83
+        _formatButtons(84) = Btn_Sym84
+        _formatButtons(85) = Btn_Sym85
+        _formatButtons(86) = Btn_Sym86
+        _formatButtons(87) = Btn_Sym87
+        _formatButtons(88) = Btn_Sym88
+        _formatButtons(89) = Btn_Sym89
+        _formatButtons(90) = Btn_Sym90
+        _formatButtons(91) = Btn_Sym91
+        _formatButtons(92) = Btn_Sym92
+        _formatButtons(93) = Btn_Sym93
+        _formatButtons(94) = Btn_Sym94
+        _formatButtons(95) = Btn_Sym95
+        _formatButtons(96) = Btn_Sym96
+        _formatButtons(97) = Btn_Sym97
+        _formatButtons(98) = Btn_Sym98
+        _formatButtons(99) = Btn_Sym99
+        _formatButtons(100) = Btn_Sym100
+        _formatButtons(101) = Btn_Sym101
     End Sub
 
-    Private Sub InitializeButtons(ByVal s As Object, ByVal e As System.EventArgs)
+    Private Sub InitializeButtons(ByVal s As Object, ByVal e As System.EventArgs) Handles Timer1.Tick
 
         ' The symbol count stays locked whenever the buttons are set up.
         SpinBoxNCSymbolCount.Enabled = False
@@ -236,7 +232,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
     End Sub
 
     Private Sub OnRadiusValueChanged(ByVal s As Object, _
-                                     ByVal e As System.EventArgs)
+                                     ByVal e As System.EventArgs) Handles Spin_MaxPctSize.ValueChanged, Spin_MinPctSize.ValueChanged
         ' Changes that arrive before _handlersWired is set are dropped and leave both radius
         ' percentages unchanged.
         If _handlersWired = False Then Exit Sub
@@ -244,18 +240,18 @@ Partial Public NotInheritable Class SymbolFormatFrm
         Dim vname As String = CType(s, SpinBoxNC).Name
 
         'Set Max Radius for this group object
-        If vname = SplitSpinBoxNCMaxRadius.Name Then
+        If vname = Spin_MaxPctSize.Name Then
             ' CInt rounds the Decimal value to the nearest whole number, with halves going to the
             ' even one, so 12.5 stores 12 and 13.5 stores 14.
-            SymbolGroups.RadiusPctMax = CInt(DirectCast(SplitSpinBoxNCMaxRadius, NumericUpDown).Value)
+            SymbolGroups.RadiusPctMax = CInt(DirectCast(Spin_MaxPctSize, NumericUpDown).Value)
             'Set Min Radius for this group object
-        ElseIf vname = SplitSpinBoxNCMinRadius.Name Then
-            SymbolGroups.RadiusPctMin = CInt(DirectCast(SplitSpinBoxNCMinRadius, NumericUpDown).Value)
+        ElseIf vname = Spin_MinPctSize.Name Then
+            SymbolGroups.RadiusPctMin = CInt(DirectCast(Spin_MinPctSize, NumericUpDown).Value)
         End If
         DoDraw()
     End Sub
 
-    Private Sub CopySymbolGroups(ByVal s As Object, ByVal e As System.EventArgs)
+    Private Sub CopySymbolGroups(ByVal s As Object, ByVal e As System.EventArgs) Handles Btn_CopyToDefaults.Click
         Dim i As Integer
 
         If UseSingleBase = True Then

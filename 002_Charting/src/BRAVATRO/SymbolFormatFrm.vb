@@ -14,23 +14,23 @@ Partial Public NotInheritable Class SymbolFormatFrm
     ''' Sets the dialog from SymbolGroups on every run; only the handlers, the saved size and
     ''' position, and the splitter are limited to the first run.
     ''' </summary>
-    Private Sub SetupForm(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub SetupForm(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         '
         Me.BackColor = Charting.ReportSettings.ThemeColors.GenFormColor
         Me.Text = FormTitle
         ' Any nonzero ShowRadiusPct shows the radius combo and uses the taller height (685 rather
         ' than 620 before DPI scaling).
         If Me.SymbolGroups.ShowRadiusPct <> 0 Then
-            Me.XRadiusCombo.Visible = True
+            Me.Panel_SymbolSize.Visible = True
             Me.Height = Charting.DpiScaler.ScaleHeight(685)
         Else
-            Me.XRadiusCombo.Visible = False
+            Me.Panel_SymbolSize.Visible = False
             Me.Height = Charting.DpiScaler.ScaleHeight(620)
         End If
         '
-        Me.GroupFormatPanel.Visible = False
-        Me.SingleBasePanel.Visible = False
-        Me.MultiplePanel.Visible = False
+        Me.Panel_SingleStyleWGroupFills.Visible = False
+        Me.Panel_SingleSymbolFormat.Visible = False
+        Me.Panel_MultipleSymbolFormat.Visible = False
         '
         ' Hide the group formatting option.
         If Not Me.IsLocked Then
@@ -39,53 +39,53 @@ Partial Public NotInheritable Class SymbolFormatFrm
                 ' We cannot have grouping unless it is part of plot formatting.
                 Me.SymbolGroups.FormatSource = Enums._ObjectFormatSource.SingleBase
             End If
-            Me.UseGroupPropsRadio.Visible = False
+            Me.Radio_SingleStyleWGroupFills.Visible = False
             ' Multiple must take SingleBase's old Top before SingleBase moves up, or both radios
             ' end at the same position.
-            Me.MutipleRadio.Top = Me.SingleBaseRadio.Top
-            Me.SingleBaseRadio.Top = Me.UseGroupPropsRadio.Top
+            Me.Radio_MultipleSymbols.Top = Me.Radio_SingleSymbol.Top
+            Me.Radio_SingleSymbol.Top = Me.Radio_SingleStyleWGroupFills.Top
         End If
         Select Case Me.SymbolGroups.FormatSource
             Case Enums._ObjectFormatSource.Group
-                Me.GroupFormatPanel.Visible = True
-                Me.UseGroupPropsRadio.Checked = True
+                Me.Panel_SingleStyleWGroupFills.Visible = True
+                Me.Radio_SingleStyleWGroupFills.Checked = True
             Case Enums._ObjectFormatSource.SingleBase
-                Me.SingleBasePanel.Visible = True
-                Me.SingleBaseRadio.Checked = True
+                Me.Panel_SingleSymbolFormat.Visible = True
+                Me.Radio_SingleSymbol.Checked = True
             Case Enums._ObjectFormatSource.Multiple
-                Me.MultiplePanel.Visible = True
-                Me.MutipleRadio.Checked = True
+                Me.Panel_MultipleSymbolFormat.Visible = True
+                Me.Radio_MultipleSymbols.Checked = True
         End Select
         ' Update the object name.
-        Me.UseGroupPropsRadio.Text = Charting.StringTable2.GetText(365088) + Me.ButtonTextSuffix
+        Me.Radio_SingleStyleWGroupFills.Text = Charting.StringTable2.GetText(365088) + Me.ButtonTextSuffix
         '
-        Me.FormatTimer.Interval = 10
-        Me.FormatTimer.Enabled = True
+        Me.Timer1.Interval = 10
+        Me.Timer1.Enabled = True
         '
         ' Setup radius max.
-        Me.SetupNCSpinner(Me.XRadiusMaxNC, Me.SymbolGroups.RadiusPctMax)
+        Me.SetupNCSpinner(Me.Spin_MaxPctSize, Me.SymbolGroups.RadiusPctMax)
         '
-        Me.SetupNCSpinner(Me.XRadiusMinNC, Me.SymbolGroups.RadiusPctMin)
+        Me.SetupNCSpinner(Me.Spin_MinPctSize, Me.SymbolGroups.RadiusPctMin)
         '
         ' Add handlers. Add these only once.
         If Not Me._handlersWired Then
-            AddHandler Me.FillColorButtonStd.Click, AddressOf Me.HandleToolStripClick
-            AddHandler Me.MAColorButtonStd.Click, AddressOf Me.HandleToolStripClick
-            AddHandler Me.BorderColorButtonStd.Click, AddressOf Me.HandleToolStripClick
-            AddHandler Me.RAColorButtonStd.Click, AddressOf Me.HandleToolStripClick
-            AddHandler Me.RA2ColorButtonStd.Click, AddressOf Me.HandleToolStripClick
-            AddHandler Me.SymbolColorButtonStd.Click, AddressOf Me.HandleToolStripClick
-            AddHandler Me.SingleBaseRadio.CheckedChanged, AddressOf Me.HandleFormatSourceChanged
-            AddHandler Me.MutipleRadio.CheckedChanged, AddressOf Me.HandleFormatSourceChanged
-            AddHandler Me.UseGroupPropsRadio.CheckedChanged, AddressOf Me.HandleFormatSourceChanged
+            AddHandler Me.Menu_ResetSymbolsDefaults.Click, AddressOf Me.HandleToolStripClick
+            AddHandler Me.Menu_LoadSymbols.Click, AddressOf Me.HandleToolStripClick
+            AddHandler Me.Menu_SaveSymbols.Click, AddressOf Me.HandleToolStripClick
+            AddHandler Me.Menu_LoadFactory.Click, AddressOf Me.HandleToolStripClick
+            AddHandler Me.Menu_LoadFills.Click, AddressOf Me.HandleToolStripClick
+            AddHandler Me.Menu_SaveFills.Click, AddressOf Me.HandleToolStripClick
+            AddHandler Me.Radio_SingleSymbol.CheckedChanged, AddressOf Me.HandleFormatSourceChanged
+            AddHandler Me.Radio_MultipleSymbols.CheckedChanged, AddressOf Me.HandleFormatSourceChanged
+            AddHandler Me.Radio_SingleStyleWGroupFills.CheckedChanged, AddressOf Me.HandleFormatSourceChanged
             '
             ' The splitter
             Call Charting.RichTextHelper.LoadFormSizeAndPos(Me, Charting.RichTextHelper.AnchorMode.SizeAndPosition)
-            Me._splitterDistance = Charting.DpiScaler.ScaleByDpi(Me.FormatSplitContainer.SplitterDistance)
+            Me._splitterDistance = Charting.DpiScaler.ScaleByDpi(Me.SplitContainer1.SplitterDistance)
             Me._groupCount = Me._splitterDistance
-            Me.FormatSplitContainer.SplitterDistance = Me._splitterDistance
+            Me.SplitContainer1.SplitterDistance = Me._splitterDistance
             ' Use the splitter or not.
-            Me.FormatSplitContainer.IsSplitterFixed = False
+            Me.SplitContainer1.IsSplitterFixed = False
         End If
         Call CreateSplitButtons()
         '

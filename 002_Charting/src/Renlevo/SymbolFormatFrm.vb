@@ -1,4 +1,4 @@
-Namespace Renlevo
+Namespace BRAVATRO
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public NotInheritable Class SymbolFormatFrm
     Inherits System.Windows.Forms.Form
@@ -267,6 +267,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
     Friend WithEvents Spin_MaxPctSize As RENLEVO1.SpinBoxNC
     Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents Spin_MinPctSize As RENLEVO1.SpinBoxNC
+    Friend WithEvents SpinBoxNCSymbolCount As RENLEVO1.SpinBoxNC
     Friend WithEvents PanelMenuStrip As RENLEVO1.PanelNC
     Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
     Friend WithEvents Menu_File As System.Windows.Forms.ToolStripMenuItem
@@ -286,17 +287,13 @@ Partial Public NotInheritable Class SymbolFormatFrm
     ''' Integers start 0 until something sets them.
     ''' </summary>
     Friend _isDirty As Boolean
-    Friend SymbolGroups As Charting.ChartStructures.SymbolGroupsStructure
     Friend _fillGroups As Charting.ChartStructures.FillGroupsStructure
     Friend _selectedIndex As Integer
     Friend _symbol As Charting.ChartStructures.SymbolStructure
     Friend _symbolGroupsBackup As Charting.ChartStructures.SymbolGroupsStructure
     Friend _lineGroups As Charting.ChartStructures.LineGroupsStructure
-    Friend FormTitle As String
-    Friend ButtonTextSuffix As String
     Friend _sourceType As Enums._SourceType
     Friend _formType As Enums._FormType
-    Friend IsLocked As Boolean
     Friend UseSingleBase As Boolean
 
     ''' <summary>
@@ -304,10 +301,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
     ''' assigned.
     ''' </summary>
     Private _displayMode As Integer
-    Private _handlersWired As Boolean
     Private _rowCount As Integer
-    Private _groupCount As Integer
-    Private _splitterDistance As Integer
 
     ''' <summary>
     ''' This array is declared without bounds, so it is Nothing until an array is assigned. Indexing
