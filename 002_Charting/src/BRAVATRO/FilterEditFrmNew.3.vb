@@ -169,7 +169,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
                     ReDim rawValues(rowLimit)
                     For rowIndex = 1 To rowLimit
 
-                        rawValues(rowIndex) = ExportHelpers.GetDataValue(AppContext.ChartFormFactory.GetInstance().GetDataTable(), rowIndex, varPos)
+                        rawValues(rowIndex) = ExportHelpers.GetCellValue(AppContext.ChartFormFactory.ActiveForm().DataSheet(), rowIndex, varPos)
                         If Not rawValues(rowIndex) Is Nothing Then
                             If VarType(rawValues(rowIndex)) = VariantType.String Then
                                 rawValues(rowIndex) = Trim(CStr(rawValues(rowIndex)))
@@ -370,7 +370,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
 
                     ReDim rawTexts(textRowLimit)
                     For textRowIndex = 1 To textRowLimit
-                        rawTexts(textRowIndex) = Trim(CStr(ExportHelpers.GetDataValue(AppContext.ChartFormFactory.GetInstance().GetDataTable(), textRowIndex, varPos)))
+                        rawTexts(textRowIndex) = Trim(CStr(ExportHelpers.GetCellValue(AppContext.ChartFormFactory.ActiveForm().DataSheet(), textRowIndex, varPos)))
                     Next textRowIndex
 
                     ' The adjacent-repeat check below relies on the order this call leaves the
