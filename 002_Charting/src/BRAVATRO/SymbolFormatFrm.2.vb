@@ -27,7 +27,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
 
             Select Case CType(sender, ToolStripMenuItem).Name
 
-                Case Menu_ResetSymbolsDefaults.Name
+                Case btnInitializeAll.Name
                     For i = 0 To ReportSettings.LastGraphElementIndex
                         ' Grp follows the loop, so each preview is drawn with SymbolGroups
                         ' pointing at group i. After the loop Grp is left at
@@ -47,9 +47,9 @@ Partial Public NotInheritable Class SymbolFormatFrm
                         End If
                     Next i
                     ' The sample is drawn once, after every group has been replaced.
-                    DrawSample()
+                    DoDraw()
 
-                Case Menu_LoadSymbols.Name
+                Case btnOpenExistingRenlevoScreen.Name
                     OpenFileDialog1 = New OpenFileDialog()
                     With OpenFileDialog1
                         If UseSingleBase Then
@@ -67,8 +67,8 @@ Partial Public NotInheritable Class SymbolFormatFrm
                             Using myTextReader As New StreamReader(.FileName)
                                 MyFileData = myTextReader.ReadToEnd()
                                 ' The file holds encoded text and must be decoded before parsing.
-                                ' It is written by SymbolFileCodec.EncodeText in the save branch.
-                                TempCurrentSymbol.ParseSymbol(SymbolFileCodec.DecodeText(MyFileData))
+                                ' It is written by SymbolFileCodec.Compress in the save branch.
+                                TempCurrentSymbol.ParseSymbol(SymbolFileCodec.Decompress(MyFileData))
                                 ' The loaded list must supply entries 0 through
                                 ' LastGraphElementIndex.
                                 For i = 0 To ReportSettings.LastGraphElementIndex
@@ -82,12 +82,12 @@ Partial Public NotInheritable Class SymbolFormatFrm
                                         End If
                                     End If
                                 Next i
-                                DrawSample()
+                                DoDraw()
                             End Using
                         End If
                     End With
 
-                Case Menu_SaveSymbols.Name
+                Case btnSaveAsNewRenlevoFormatScreen.Name
                     saveFileDialog1 = New SaveFileDialog()
                     With saveFileDialog1
                         If UseSingleBase Then
@@ -119,12 +119,12 @@ Partial Public NotInheritable Class SymbolFormatFrm
                                 For i = 0 To TempSymbolGroups.Count2
                                     TempSymbolGroups.Symbols2(i) = CType(SymbolGroups.Group(i).Clone(), SymbolStructure)
                                 Next i
-                                mySreamWriter.Write(SymbolFileCodec.EncodeText(TempSymbolGroups.Serialize()))
+                                mySreamWriter.Write(SymbolFileCodec.Compress(TempSymbolGroups.Serialize()))
                             End Using
                         End If
                     End With
 
-                Case Menu_LoadFactory.Name
+                Case btnInitializeAllFillProperties.Name
                     ' This resets whole symbols, not only their fills. Single-base mode takes the
                     ' default shapes and the other mode the default colors.
                     If UseSingleBase Then
@@ -143,9 +143,9 @@ Partial Public NotInheritable Class SymbolFormatFrm
                             End If
                         End If
                     Next i
-                    DrawSample()
+                    DoDraw()
 
-                Case Menu_LoadFills.Name
+                Case btnOpenExistingRenlevoFillFormatScreen.Name
                     OpenFileDialog2 = New OpenFileDialog()
                     With OpenFileDialog2
                         If UseSingleBase Then
@@ -160,7 +160,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                             ReportSettings.GeneralDataDirectory = FileHelpers.GetParentPath(.FileName)
                             Using reader As New StreamReader(.FileName)
                                 MyFileData = reader.ReadToEnd()
-                                TempFunctions.ParseText(SymbolFileCodec.DecodeText(MyFileData))
+                                TempFunctions.ParseText(SymbolFileCodec.Decompress(MyFileData))
                                 For i = 0 To ReportSettings.LastGraphElementIndex
                                     SymbolGroups.Grp = i
                                     ' Only Fill is replaced here. The shape and other symbol
@@ -177,12 +177,12 @@ Partial Public NotInheritable Class SymbolFormatFrm
                                         End If
                                     End If
                                 Next i
-                                DrawSample()
+                                DoDraw()
                             End Using
                         End If
                     End With
 
-                Case Menu_SaveFills.Name
+                Case btnSaveAsNewRenlevoFillFormatScreen.Name
                     SFD2 = New SaveFileDialog()
                     With SFD2
                         If UseSingleBase Then
@@ -205,7 +205,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                                 For i = 0 To TempFills.ItemCount
                                     TempFills.Fills(i) = CType(SymbolGroups.Group(i).Fill.Clone(), FillStructure)
                                 Next i
-                                mySreamWriter.Write(SymbolFileCodec.EncodeText(TempFills.Serialize()))
+                                mySreamWriter.Write(SymbolFileCodec.Compress(TempFills.Serialize()))
                             End Using
                         End If
                     End With
@@ -224,21 +224,21 @@ Partial Public NotInheritable Class SymbolFormatFrm
         If CType(sender, RadioButton).Checked Then
             ' All three panels are hidden first, so exactly one stays visible for the chosen
             ' format source.
-            Panel_SingleSymbolFormat.Visible = False
-            Panel_MultipleSymbolFormat.Visible = False
-            Panel_SingleStyleWGroupFills.Visible = False
+            SingleBasePanel.Visible = False
+            MultiplePanel.Visible = False
+            GroupFormatPanel.Visible = False
             Select Case CType(sender, RadioButton).Name
-                Case Radio_SingleSymbol.Name
-                    Panel_SingleSymbolFormat.Visible = True
+                Case SingleBaseRadio.Name
+                    SingleBasePanel.Visible = True
                     SymbolGroups.FormatSource = Enums._ObjectFormatSource.SingleBase
-                Case Radio_MultipleSymbols.Name
-                    Panel_MultipleSymbolFormat.Visible = True
+                Case MutipleRadio.Name
+                    MultiplePanel.Visible = True
                     SymbolGroups.FormatSource = Enums._ObjectFormatSource.Multiple
-                Case Radio_SingleStyleWGroupFills.Name
-                    Panel_SingleStyleWGroupFills.Visible = True
+                Case UseGroupPropsRadio.Name
+                    GroupFormatPanel.Visible = True
                     SymbolGroups.FormatSource = Enums._ObjectFormatSource.Group
             End Select
-            DrawSample()
+            DoDraw()
         End If
     End Sub
 
@@ -258,7 +258,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
             LineRenderer.ApplyPresetSymbol(ComboBox1.SelectedIndex + 1, SymbolGroups.Group(SymbolGroups.Grp))
             AxisRangeCalculator.DrawSymbolImage(3, LineRenderer.GetCurrentSymbol(SymbolGroups), _formatButtons(SymbolGroups.Grp).Image)
         End If
-        DrawSample()
+        DoDraw()
     End Sub
 End Class
 End Namespace
