@@ -55,6 +55,7 @@ Partial Public NotInheritable Class PanelFrm
                 ' Both forms are marked as running before ConfigureOutputForm is called, so that
                 ' call already sees a run in progress.
                 ReportSettings.EditorHost.ProcNotRunning = False
+                ReportPrinter.ProcedureForm = Me
                 ReportPrinter.ProcedureForm.ProcNotRunning = False
                 ReportPrinter.ConfigureOutputForm(ReportSettings.EditorHost)
 
