@@ -12,7 +12,7 @@ Partial Friend NotInheritable Class ReportBuilder8
         ReportPrinter.ApplyTabsToSelection(_rulers(5), ElementType)
         ReportPrinter.SetPosition(ElementType, 1, 1)
         ReportPrinter.WriteLabel(StringTable2.GetText(769593), StringTable2.GetText(769593), 0, ElementType)
-        PercentLabel = Format(100 * Ratio, StringTable2.GetText(824254)) & StringTable2.GetText(809012)
+        PercentLabel = Strings.Format(100 * Ratio, StringTable2.GetText(824254)) & StringTable2.GetText(809012)
         ReportPrinter.WriteCell("", 0, StringTable2.GetText(83975), 0, StringTable2.GetText(476727) & YLabel, 0, StringTable2.GetText(476798) & YLabel, 0, StringTable2.GetText(84038), 0, StringTable2.GetText(856447), 0, "", 0, ElementType)
         ReportPrinter.WriteCell("", 0, StringTable2.GetText(856468), 0, StringTable2.GetText(752663), 0, StringTable2.GetText(752663), 0, StringTable2.GetText(856468), 0, StringTable2.GetText(856491) & PercentLabel, 0, "", 0, ElementType)
         ReportPrinter.WriteCell(StringTable2.GetText(779954), 0, StringTable2.GetText(735577), 0, StringTable2.GetText(735577), 0, StringTable2.GetText(735577), 0, StringTable2.GetText(735577), 0, StringTable2.GetText(856506), 0, "", 0, ElementType)

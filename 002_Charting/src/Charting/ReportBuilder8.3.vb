@@ -12,7 +12,7 @@ Namespace Charting
 
             ReportPrinter.WriteLabel(StringTable2.GetText(769708), StringTable2.GetText(769708), 0, ElementType)
             ' Ratio is a fraction, so 0.95 prints as 95 followed by the suffix text.
-            PercentLabel = Format(100 * Ratio, StringTable2.GetText(824254)) & StringTable2.GetText(809012)
+            PercentLabel = Strings.Format(100 * Ratio, StringTable2.GetText(824254)) & StringTable2.GetText(809012)
 
             ReportPrinter.WriteCell("", 0, StringTable2.GetText(83975), 0, StringTable2.GetText(476727) & YLabel, 0, StringTable2.GetText(476798) & YLabel, 0, StringTable2.GetText(84038), 0, StringTable2.GetText(856447), 0, "", 0, ElementType)
 
@@ -76,7 +76,7 @@ Namespace Charting
 
             ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, ElementType)
 
-            ReportPrinter.WriteCell(StringTable2.GetText(857860) & Format(Ratio2, Caption) & StringTable2.GetText(857905) & Format(Tolerance, Caption) & StringTable2.GetText(172067), 0, ElementType)
+            ReportPrinter.WriteCell(StringTable2.GetText(857860) & Strings.Format(Ratio2, Caption) & StringTable2.GetText(857905) & Strings.Format(Tolerance, Caption) & StringTable2.GetText(172067), 0, ElementType)
 
             ' Notes are written only when the notes option is on and both groups have summary
             ' data. Otherwise the section ends after the tolerance line.

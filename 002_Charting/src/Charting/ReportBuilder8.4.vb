@@ -10,7 +10,7 @@ Namespace Charting
             ReportPrinter.ApplyTabsToSelection(_rulers(7), ElementType)
             ReportPrinter.SetPosition(ElementType, 1, 1)
             ReportPrinter.WriteLabel(StringTable2.GetText(769973), StringTable2.GetText(769973), 0, ElementType)
-            PercentLabel = Format(100 * Ratio, StringTable2.GetText(824254)) & StringTable2.GetText(809012)
+            PercentLabel = Strings.Format(100 * Ratio, StringTable2.GetText(824254)) & StringTable2.GetText(809012)
             ReportPrinter.WriteCell("", 0, "", 0, "", 0, "", 0, StringTable2.GetText(856447), 0, ElementType)
             ReportPrinter.WriteCell("", 0, "", 0, "", 0, StringTable2.GetText(529533), 0, StringTable2.GetText(856491) & PercentLabel, 0, ElementType)
             ReportPrinter.WriteCell(StringTable2.GetText(779954), 0, StringTable2.GetText(858266), 0, StringTable2.GetText(858281), 0, StringTable2.GetText(527484), 0, StringTable2.GetText(856506), 0, ElementType)

@@ -14,7 +14,7 @@ Partial Friend NotInheritable Class ReportBuilder8
         ReportPrinter.WriteLabel(StringTable2.GetText(769463), StringTable2.GetText(769463), 0, ElementType)
 
         ' PercentLabel is built once because both header rows show it.
-        PercentLabel = Format(100 * Ratio, StringTable2.GetText(824254)) & StringTable2.GetText(809012)
+        PercentLabel = Strings.Format(100 * Ratio, StringTable2.GetText(824254)) & StringTable2.GetText(809012)
         ReportPrinter.WriteCell("", 0, StringTable2.GetText(83975), 0, StringTable2.GetText(84038), 0, PercentLabel, 0, "", 0, StringTable2.GetText(856447), 0, "", 0, ElementType)
         ReportPrinter.WriteCell("", 0, StringTable2.GetText(256984), 0, StringTable2.GetText(256984), 0, StringTable2.GetText(858830), 0, "", 0, StringTable2.GetText(856491) & PercentLabel, 0, "", 0, ElementType)
         ReportPrinter.WriteCell(StringTable2.GetText(779954), 0, StringTable2.GetText(530542), 0, StringTable2.GetText(530542), 0, StringTable2.GetText(530542), 0, StringTable2.GetText(527415), 0, StringTable2.GetText(856506), 0, "", 0, ElementType)

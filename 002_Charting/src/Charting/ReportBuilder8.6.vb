@@ -18,7 +18,7 @@ NotInheritable Partial Friend Class ReportBuilder8
         ReportPrinter.WriteLabel(StringTable2.GetText(770088), StringTable2.GetText(770088), 0, ElementType)
 
         ' Ratio is shown as a percentage, e.g. 0.05 gives 5 plus the suffix text.
-        PercentLabel = Format(100 * Ratio, StringTable2.GetText(824254)) & StringTable2.GetText(809012)
+        PercentLabel = Strings.Format(100 * Ratio, StringTable2.GetText(824254)) & StringTable2.GetText(809012)
 
         ReportPrinter.WriteCell("", 0, StringTable2.GetText(83975), 0, StringTable2.GetText(83975), 0, StringTable2.GetText(84038), 0, StringTable2.GetText(84038), 0, StringTable2.GetText(856447), 0, "", 0, ElementType)
 

@@ -379,9 +379,15 @@ Partial Module ReportPrinter
         LayoutSettings.CurrentCount = 0
     End Sub
 
-    ''' <summary>Closes the table when the page is full.</summary>
-    Public Sub CheckPageEnd(ByRef he As PlotData.HeType)
-        If LayoutSettings.CurrentCount >= LayoutSettings.MaxCount Then EndTable(he)
+    ''' <summary>
+    ''' After a row: when the page is full, its line count starts over and the caller's
+    ''' headings-written flag is cleared, so the headings are written again on the next page.
+    ''' </summary>
+    Public Sub CheckPageEnd(ByRef headingsWritten As Integer)
+        If LayoutSettings.CurrentCount >= LayoutSettings.MaxCount Then
+            LayoutSettings.CurrentCount = 0
+            headingsWritten = 0
+        End If
     End Sub
 
     ' The ends of the blocks the procedures write: a gap line after a row group, a total or
