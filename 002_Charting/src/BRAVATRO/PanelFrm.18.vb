@@ -168,15 +168,15 @@ sendMessage:
         If FileHelpers.IsValidDirectoryPath(tdir) Then
             Call ButtonFactory.ExportRecords(errvalue, 2, tfilename, NumFields, Records, ProcIdNum)
             If errvalue = 1 Then
-                RichTextHelper.AppendText(RichTextBox_Notes, "Template Saved as: ")
+                RichTextHelper.AppendNote(RichTextBox_Notes, "Template Saved as: ")
             Else
-                RichTextHelper.AppendText(RichTextBox_Notes, "Template Not Saved")
+                RichTextHelper.AppendNote(RichTextBox_Notes, "Template Not Saved")
             End If
             ' True only means the directory was valid; a failed export still returns True, and
             ' only the notes show the outcome.
             Return True
         Else
-            RichTextHelper.AppendText(RichTextBox_Notes, "Template Not Saved")
+            RichTextHelper.AppendNote(RichTextBox_Notes, "Template Not Saved")
             Return False
         End If
     End Function
@@ -195,7 +195,7 @@ sendMessage:
             ' import.
             Call ButtonFactory.DisplayTemplate(Records, NumFields, Me)
 
-            RichTextHelper.AppendText(RichTextBox_Notes, "Template '" & tfilename & "' has been opened.")
+            RichTextHelper.AppendNote(RichTextBox_Notes, "Template '" & tfilename & "' has been opened.")
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
         End If

@@ -137,7 +137,7 @@ Partial Public NotInheritable Class PanelFrm
             Dim tabstring As String = StringTable2.GetText(399696)
             ButtonFactory.GetUserFields(Records, NumFields)
             Call ButtonFactory.ImportRecords(tabstring, NumFields, ProcIdNum, Records)
-            RichTextHelper.SetRichText(RichTextBox_Notes, StringTable2.GetText(399711) & tabstring & StringTable2.GetText(399730))
+            RichTextHelper.AppendNote(RichTextBox_Notes, StringTable2.GetText(399711) & tabstring & StringTable2.GetText(399730))
             TempID = ""
             ButtonFactory.GetDefaultFields(Records, NumFields, Me)
         End If
