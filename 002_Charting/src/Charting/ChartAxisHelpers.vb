@@ -208,6 +208,15 @@ Partial Module ChartAxisHelpers
 
     End Function
 
+    ''' <summary>
+    ''' Which parts of an axis show: the first flag when its line is active, the second when its line or its
+    ''' labels (Ref) are active.
+    ''' </summary>
+    Public Sub DoubleLineAxisAdj(ByVal lineActive As Integer, ByVal labelsActive As Integer, ByRef showLine As Integer, ByRef showLabels As Integer)
+        showLine = If(lineActive <> 0, 1, 0)
+        showLabels = If(lineActive <> 0 Or labelsActive <> 0, 1, 0)
+    End Sub
+
     Public Sub SetAxisVisibility(ByRef PlotType As ChartStructures.ScatterPlotType)
 
         ' Axis 3 takes ShowAxis 0 and 1, while axis 0 takes ShowAxis 3 and then 2. All five
@@ -2253,7 +2262,7 @@ Partial Module ChartAxisHelpers
                 .Y2 = BY2
             End With
 
-            GeometryUtil.DoBrushStructureLine(LineType, GrpStruct, TempLine, ThePen, KeyGrp)
+            LineRenderer.DrawStyledLine(LineType, LineRenderer.GetLineFormat(KeyGrp, GrpStruct), TempLine, ThePen)
 
             ' The anti-alias mode stays set on the caller's Graphics after return.
             g.SmoothingMode = SmoothingMode.AntiAlias
@@ -2304,7 +2313,7 @@ Partial Module ChartAxisHelpers
                 .BX1 = BX1 : .BY1 = BY1 : .BX2 = BX2 : .BY2 = BY2
                 .X1 = BX1 : .X2 = BX2 : .Y1 = BY1 : .Y2 = BY2
             End With
-            GeometryUtil.DoBrushLine(LineType, GrpStruct, TempLine, ThePen)
+            LineRenderer.DrawStyledLine(LineType, LineRenderer.GetLineFormat(GrpStruct), TempLine, ThePen)
             g.SmoothingMode = SmoothingMode.AntiAlias
             g.DrawLine(ThePen, BX1, BY1, BX2, BY2)
         End If
@@ -2369,7 +2378,7 @@ Partial Module ChartAxisHelpers
                 .Y2 = BY2
             End With
 
-            GeometryUtil.DoBrushStructureLine(Width, GrpStruct, TempLine, ThePen, KeyGrp)
+            LineRenderer.DrawStyledLine(Width, LineRenderer.GetLineFormat(KeyGrp, GrpStruct), TempLine, ThePen)
             g.SmoothingMode = SmoothingMode.AntiAlias
             g.DrawLine(ThePen, BX1, BY1, BX2, BY2)
 
@@ -2433,7 +2442,7 @@ Partial Module ChartAxisHelpers
                 .Y2 = BY2
             End With
 
-            GeometryUtil.DoBrushLine(Width, GrpStruct, TempLine, ThePen)
+            LineRenderer.DrawStyledLine(Width, LineRenderer.GetLineFormat(GrpStruct), TempLine, ThePen)
             g.SmoothingMode = SmoothingMode.AntiAlias
             g.DrawLine(ThePen, BX1, BY1, BX2, BY2)
 
@@ -2496,7 +2505,7 @@ Partial Module ChartAxisHelpers
             .Y2 = BY2
         End With
 
-        GeometryUtil.DoBrushStructureLine(Width, GrpStruct, TempLine, ThePen, KeyGrp)
+        LineRenderer.DrawStyledLine(Width, LineRenderer.GetLineFormat(KeyGrp, GrpStruct), TempLine, ThePen)
         g.SmoothingMode = SmoothingMode.AntiAlias
         g.DrawLine(ThePen, BX1, BY1,
                     BX2, BY2)
@@ -2514,7 +2523,7 @@ Partial Module ChartAxisHelpers
 
         ' Title1(2) must be set before the assignments below, which all take it as it stands at
         ' that point.
-        PlotType.Labs.Title1(2).Color = ReportSettings.L_COLOR_TEXT_AXES(0)
+        PlotType.Labs.Title1(2).Color = ColorTranslator.ToOle(ReportSettings.L_COLOR_TEXT_AXES(0))
         PlotType.Labs.Title1(2).Font = ReportSettings.PlotFontDefaults
 
         PlotType.Labs.Title2(2) = PlotType.Labs.Title1(2)

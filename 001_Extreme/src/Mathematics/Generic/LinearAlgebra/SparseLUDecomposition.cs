@@ -22,7 +22,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
         private A tolerance;
 
-        private NN pivoting;
+        private SparseColumnOrdering pivoting;
 
         private A threshold;
 
@@ -44,7 +44,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // Defaults apply before the null check, so the fields are set even when the
             // constructor throws.
             this.tolerance = Operations<A>.Epsilon;
-            this.pivoting = NN.V;
+            this.pivoting = SparseColumnOrdering.MinimumDegreeAtA;
             this.threshold = Operations<A>.One;
 
             if (null == matrix) throw new ArgumentNullException("matrix");
@@ -63,7 +63,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// <summary>
         /// Gets or sets how rows and columns are ordered.
         /// </summary>
-        internal NN PivotingStrategy
+        internal SparseColumnOrdering PivotingStrategy
         {
             get { return this.pivoting; }
 
@@ -134,14 +134,14 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
                 Permutation rowPermutation = null;
                 Permutation columnPermutation = null;
-                // Only NN.V requests a fill-reducing column ordering; NN.O and any other value
+                // Only SparseColumnOrdering.MinimumDegreeAtA requests a fill-reducing column ordering; SparseColumnOrdering.Natural and any other value
                 // keep the identity ordering.
                 switch (this.pivoting)
                 {
-                    case NN.V:
+                    case SparseColumnOrdering.MinimumDegreeAtA:
                         columnPermutation = matrix.GetColumnOrdering();
                         break;
-                    case NN.O:
+                    case SparseColumnOrdering.Natural:
                     default:
                         columnPermutation = new Permutation(matrix.ColumnCount);
                         break;
@@ -215,7 +215,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             var indices = new int[values.Length];
             var length = this.SolveSparse(rightHandSide, values, indices);
             // Sorts the first length indices so the sparse result is filled in index order.
-            DV.AB(indices, 0, length);
+            Array.Sort(indices, 0, length);
 
             result.YF(length);
             // Clears the destination before the nonzero entries are copied in.
@@ -250,14 +250,14 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
             var rhsStorage = rightHandSide.FE();
 
-            var rhsValues = rhsStorage.get_O();
-            var rhsCount = rhsStorage.get_O();
-            var rhsFirst = rhsStorage.get_V();
+            var rhsValues = rhsStorage.Values;
+            var rhsCount = rhsStorage.Size;
+            var rhsFirst = rhsStorage.Beg;
             for (int i = 0; i < rhsCount; i++)
             {
                 // Each nonzero is moved to its row position after pivoting, so the triangular
                 // solves work in factored order.
-                indices[i] = this.RowPermutation.Inverse(rhsStorage.get_O()[rhsFirst + i]);
+                indices[i] = this.RowPermutation[rhsStorage.Indexes[rhsFirst + i]];
                 values[indices[i]] = rhsValues[rhsFirst + i];
             }
 
@@ -265,8 +265,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             var upper = (SparseCompressedColumnMatrix<A>)this.UpperTriangularFactor;
             // The lower solve extends the index list with fill-in and returns its new count, which
             // the upper solve then takes as input.
-            int n = lower.YF(rhsCount, indices, values);
-            n = upper.YF(n, indices, values);
+            int n = lower.SymbolicCholesky(rhsCount, indices, values);
+            n = upper.SymbolicCholesky(n, indices, values);
 
             return n;
         }
