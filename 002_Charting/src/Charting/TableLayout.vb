@@ -450,7 +450,7 @@ Module TableLayout
             ' IncludeAll is set, a row flagged 1 in any Excluded group is dropped. Without a break
             ' value, the group exclusion alone decides.
             If panel.BreakValue > 0 Then
-                d2 = BreakVariableBuilder.IIfInt(CInt(records(r).Values(panel.BreakIndex) = panel.BreakValue), 1, 0)
+                d2 = CInt(IIf(CInt(records(r).Values(panel.BreakIndex) = panel.BreakValue), 1, 0))
                 If d2 = 1 Then
                     If panel.IncludeAll = 0 Then
                         For r1 As Integer = 1 To panel.NumGroups
@@ -728,7 +728,7 @@ Module TableLayout
         End If
         If iWidth > 0 Then
             If IsNumeric(variables(iWidth).Rows(0)) Then
-                zWidth = MathHelper.ReadInterval(variables(iWidth).Rows(0))
+                zWidth = MathHelper.ReadPositiveDouble(variables(iWidth).Rows(0))
                 If zWidth = 0 Then zWidth = -1.7E+308
             Else : zWidth = -1.7E+308
             End If
