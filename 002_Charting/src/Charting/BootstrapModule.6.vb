@@ -342,7 +342,7 @@ Partial Module BootstrapModule
         frmTemp3 = GrpText.richtextbox1
 
 
-        RichTextHelper.SetTextControl(frmTemp3, ("Calculations, Please Wait"))
+        RichTextHelper.AppendNote(frmTemp3, ("Calculations, Please Wait"))
         GrpText.richtextbox1 = frmTemp3
 
         If SP.NumRows > 0 Then
