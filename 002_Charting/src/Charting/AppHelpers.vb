@@ -971,6 +971,19 @@ Partial Module AppHelpers
     End Function
 
 
+    ''' <summary>
+    ''' A column width (twips) made a whole number of spaces of the report's font
+    ''' (Tolerances.DefaultFont), rounded up, so the columns line up with the text.
+    ''' </summary>
+    Public Function RoundToSpaceWidth(ByVal width As Double) As Double
+        Dim space As Double
+        Using font As New System.Drawing.Font(Tolerances.DefaultFont.Font.FontName, CSng(Tolerances.DefaultFont.Font.Size))
+            space = ToTwips(TextRenderer.MeasureText(" ", font, System.Drawing.Size.Empty, TextFormatFlags.NoPadding).Width)
+        End Using
+        If space <= 0 Then Return width
+        Return Math.Ceiling(width / space) * space
+    End Function
+
 End Module
 
 
