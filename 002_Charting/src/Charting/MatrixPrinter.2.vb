@@ -897,10 +897,18 @@ RestartLayout:
 	End Function
 
 	''' <summary>
-	''' Prints a table laid out by FillCellRows: rows 0 and 1 hold the two heading rows, column 0
-	''' the row labels, the rows from 2 the values.
+	''' Prints a table laid out by FillCellRows with the label ruler of extra (see PrintMatrix).
 	''' </summary>
 	Public Sub PrintWithExtras(ByRef printInfo As MatPrintType, ByRef extra As MatPrintExtraType, ByRef output(,) As Object, ByRef he As PlotData.HeType)
+		printInfo.SetLabelRulerFromExtra(extra)
+		PrintMatrix(printInfo, output, he)
+	End Sub
+
+	''' <summary>
+	''' Prints a table laid out as FillCellRows lays it out: rows 0 and 1 hold the two heading rows,
+	''' column 0 the row labels, the rows from 2 the values; the rulers are the ones printInfo has.
+	''' </summary>
+	Public Sub PrintMatrix(ByRef printInfo As MatPrintType, ByRef output(,) As Object, ByRef he As PlotData.HeType)
 		Dim lastRow As Integer = output.GetUpperBound(0)
 		Dim lastCol As Integer = output.GetUpperBound(1)
 		Dim rowLabels(lastRow - 1) As String
@@ -920,7 +928,8 @@ RestartLayout:
 		Next row
 		printInfo.NumRows = lastRow - 1
 		printInfo.NumColumns = lastCol
-		printInfo.SetLabelRulerFromExtra(extra)
+		' The values are a full grid, not a packed symmetric matrix.
+		printInfo.MatFormat = 1
 		printInfo.WriteObjectTable(0, cells, rowLabels, headers1, headers2, he)
 	End Sub
 

@@ -93,7 +93,7 @@ Partial Module ReportPrinter
 		Attr.Font.Bold = AttributeType.Bold
 		Attr.Font.FontName = Tolerances.DefaultFont.Font.FontName
 		Attr.Font.Size = Tolerances.DefaultFont.Font.Size
-		Attr.Color = System.Drawing.Color.FromName(Tolerances.ColorName)
+		Attr.Color = System.Drawing.Color.FromName(TextColorName)
 		NumRows = DataItem.GetUpperBound(0)
 		For RowNum = 1 To NumRows - 1
 			OutputLine = OutputLine & FormatValue(DataItem(RowNum), Attrib(RowNum)) & vbCrLf
