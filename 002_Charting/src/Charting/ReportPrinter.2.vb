@@ -270,17 +270,17 @@ Partial Module ReportPrinter
 
     End Sub
     ''' <summary>
-    ''' Indices 1 to last-1 get ", " and the last gets ", and ". For example, A, B, C at 1..3
-    ''' produce "A, B, C, and ". Index 0 is used only when the upper bound is 0.
+    ''' Writes one row of the table: indices 1 to last-1 are followed by a tab, to the ruler's next
+    ''' stop, and the last ends the line. Index 0 is used only when the upper bound is 0.
     ''' </summary>
     Public Sub WriteFormattedRow(ByVal values() As Object, ByVal cells() As PlotData.Cell3, ByVal report As PlotData.HeType)
         Dim last As Integer = values.GetUpperBound(0)
         Dim itemText As String
         For index As Integer = 1 To last - 1
-            itemText = FormatValue(values(index), cells(index)) + ", "
+            itemText = FormatValue(values(index), cells(index)) + vbTab
             Call AppendFormattedText(itemText, cells(index), True)
         Next index
-        itemText = FormatValue(values(last), cells(last)) + ", and "
+        itemText = FormatValue(values(last), cells(last)) + vbCrLf
         Call AppendFormattedText(itemText, cells(last), True)
     End Sub
 
@@ -298,9 +298,9 @@ Partial Module ReportPrinter
         last = values.GetUpperBound(0) '9/25/98
         For index As Integer = 1 To last - 1
             ' text starts as Nothing, which += treats as an empty string.
-            text += FormatValue(values(index), styles(index)) + ", "
+            text += FormatValue(values(index), styles(index)) + vbTab
         Next
-        text += FormatValue(values(last), styles(last)) + ", and "
+        text += FormatValue(values(last), styles(last)) + vbCrLf
         Call AppendFormattedText(text, cell, True)
 
     End Sub
