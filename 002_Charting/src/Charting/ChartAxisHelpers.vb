@@ -109,18 +109,18 @@ Partial Module ChartAxisHelpers
     End Function
 
     ''' <summary>
-    ''' The dialog edits a clone of FillBack. The caller's fill is replaced only when DidCancel is
+    ''' The dialog edits a clone of FillBack. The caller's fill is replaced only when Cancelled is
     ''' false, and the form is disposed either way.
     ''' </summary>
     Public Sub ShowFillDialog(ByRef FillBack As ChartStructures.FillStructure)
         Dim Col As DialogResult
 
         Dim f As BRAVATRO.FillColorFrm = AppContext.ChartFormFactory.GetFillColorFrm()
-        f.OriginalBack = CType(FillBack.Clone(), ChartStructures.FillStructure)
+        f.Fill = CType(FillBack.Clone(), ChartStructures.FillStructure)
 
         Col = AppContext.ChartFormFactory.GetFillColorFrm().ShowDialog()
-        If Not AppContext.ChartFormFactory.GetFillColorFrm().DidCancel Then
-            FillBack = CType(AppContext.ChartFormFactory.GetFillColorFrm().OriginalBack.Clone(), ChartStructures.FillStructure)
+        If Not AppContext.ChartFormFactory.GetFillColorFrm().Cancelled Then
+            FillBack = CType(AppContext.ChartFormFactory.GetFillColorFrm().Fill.Clone(), ChartStructures.FillStructure)
 
         End If
 
@@ -2262,7 +2262,7 @@ Partial Module ChartAxisHelpers
                 .Y2 = BY2
             End With
 
-            LineRenderer.DrawStyledLine(LineType, LineRenderer.GetLineFormat(KeyGrp, GrpStruct), TempLine, ThePen)
+            LineRenderer.DrawStyledLine(LineType, LineRenderer.GetLineFormat(GrpStruct, KeyGrp), TempLine, ThePen)
 
             ' The anti-alias mode stays set on the caller's Graphics after return.
             g.SmoothingMode = SmoothingMode.AntiAlias
@@ -2378,7 +2378,7 @@ Partial Module ChartAxisHelpers
                 .Y2 = BY2
             End With
 
-            LineRenderer.DrawStyledLine(Width, LineRenderer.GetLineFormat(KeyGrp, GrpStruct), TempLine, ThePen)
+            LineRenderer.DrawStyledLine(Width, LineRenderer.GetLineFormat(GrpStruct, KeyGrp), TempLine, ThePen)
             g.SmoothingMode = SmoothingMode.AntiAlias
             g.DrawLine(ThePen, BX1, BY1, BX2, BY2)
 
@@ -2505,7 +2505,7 @@ Partial Module ChartAxisHelpers
             .Y2 = BY2
         End With
 
-        LineRenderer.DrawStyledLine(Width, LineRenderer.GetLineFormat(KeyGrp, GrpStruct), TempLine, ThePen)
+        LineRenderer.DrawStyledLine(Width, LineRenderer.GetLineFormat(GrpStruct, KeyGrp), TempLine, ThePen)
         g.SmoothingMode = SmoothingMode.AntiAlias
         g.DrawLine(ThePen, BX1, BY1,
                     BX2, BY2)
@@ -2618,5 +2618,43 @@ Partial Module ChartAxisHelpers
             End If
         End If
     End Sub
+
+    ''' <summary>
+    ''' Gives a text line the layout of another (which layout is active, alignment, margins, rotation, shifts and
+    ''' positions), keeping its own text, font and color.
+    ''' </summary>
+    Public Sub CopyTextLayout(ByVal source As ChartStructures.TextLineStructure, ByRef target As ChartStructures.TextLineStructure)
+        target.LayType = source.LayType
+        target.HortAlign = CopyOf(source.HortAlign)
+        target.VertAlign = CopyOf(source.VertAlign)
+        target.VertPosition = CopyOf(source.VertPosition)
+        target.MarginAbove = CopyOf(source.MarginAbove)
+        target.MarginBelow = CopyOf(source.MarginBelow)
+        target.Rotation = CopyOf(source.Rotation)
+        target.ShiftH = CopyOf(source.ShiftH)
+        target.ShiftV = CopyOf(source.ShiftV)
+        target.LocationH = CopyOf(source.LocationH)
+        target.LocationV = CopyOf(source.LocationV)
+    End Sub
+
+    ''' <summary>The same for the text lines of pie labels.</summary>
+    Public Sub CopyTextLayout(ByVal source As ChartStructures.TextPieLineStructure, ByRef target As ChartStructures.TextPieLineStructure)
+        target.LayType = source.LayType
+        target.HortAlign = CopyOf(source.HortAlign)
+        target.VertAlign = CopyOf(source.VertAlign)
+        target.VertPosition = CopyOf(source.VertPosition)
+        target.MarginAbove = CopyOf(source.MarginAbove)
+        target.MarginBelow = CopyOf(source.MarginBelow)
+        target.Rotation = CopyOf(source.Rotation)
+        target.ShiftH = CopyOf(source.ShiftH)
+        target.ShiftV = CopyOf(source.ShiftV)
+        target.LocationH = CopyOf(source.LocationH)
+        target.LocationV = CopyOf(source.LocationV)
+    End Sub
+
+    Private Function CopyOf(Of T)(ByVal values() As T) As T()
+        If values Is Nothing Then Return Nothing
+        Return CType(values.Clone, T())
+    End Function
 End Module
 End Namespace

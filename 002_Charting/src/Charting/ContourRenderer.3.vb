@@ -98,8 +98,8 @@ Partial Module ContourRenderer
 
     'Calculate the amount of spacing
     'required for the axis due to ticks
-    XAxisLabelHeight = GeometryUtil.GetFontHeightInPixels(ContourPlot.Axis(2).TickMajor)
-    XAxisTitleHeight = GeometryUtil.GetFontHeightInPixels(ContourPlot.Axis(2).TickMinor)
+    XAxisLabelHeight = GeometryUtil.GetTic(ContourPlot.Axis(2).TickMajor)
+    XAxisTitleHeight = GeometryUtil.GetTic(ContourPlot.Axis(2).TickMinor)
 
     ContourPlot.Axis(2).DataTickLength = 0
     ContourPlot.Meta.AxisLoc(2) += _
@@ -146,8 +146,8 @@ Partial Module ContourRenderer
     End If
 
     'Calculate the amount of spacing required for the axis due to ticks
-    XAxisLabelHeight = GeometryUtil.GetFontHeightInPixels(ContourPlot.Axis(3).TickMajor)
-    XAxisTitleHeight = GeometryUtil.GetFontHeightInPixels(ContourPlot.Axis(3).TickMinor)
+    XAxisLabelHeight = GeometryUtil.GetTic(ContourPlot.Axis(3).TickMajor)
+    XAxisTitleHeight = GeometryUtil.GetTic(ContourPlot.Axis(3).TickMinor)
 
     ContourPlot.Axis(3).DataTickLength = 0
     i += MathHelper.ScaleValue(XAxisLabelHeight, XAxisTitleHeight, ContourPlot.Axis(3).DataTickLength)
@@ -413,8 +413,8 @@ Partial Module ContourRenderer
     End With
 
     'Add space for ticks
-    XAxisLabelHeight = GeometryUtil.GetFontHeightInPixels(ContourPlot.Axis(0).TickMajor)
-    XAxisTitleHeight = GeometryUtil.GetFontHeightInPixels(ContourPlot.Axis(0).TickMinor)
+    XAxisLabelHeight = GeometryUtil.GetTic(ContourPlot.Axis(0).TickMajor)
+    XAxisTitleHeight = GeometryUtil.GetTic(ContourPlot.Axis(0).TickMinor)
     ContourPlot.Axis(0).DataTickLength = 0
     ContourPlot.Meta.AxisLoc(0) += MathHelper.ScaleValue(XAxisLabelHeight, XAxisTitleHeight, _
     ContourPlot.Axis(0).DataTickLength)
@@ -441,8 +441,8 @@ Partial Module ContourRenderer
     ContourPlot.Meta.AxisLineLoc(1) = i
 
     'Calculate the amount of spacing required for the axis due to ticks
-    XAxisLabelHeight = GeometryUtil.GetFontHeightInPixels(ContourPlot.Axis(1).TickMajor)
-    XAxisTitleHeight = GeometryUtil.GetFontHeightInPixels(ContourPlot.Axis(1).TickMinor)
+    XAxisLabelHeight = GeometryUtil.GetTic(ContourPlot.Axis(1).TickMajor)
+    XAxisTitleHeight = GeometryUtil.GetTic(ContourPlot.Axis(1).TickMinor)
 
     ContourPlot.Axis(1).DataTickLength = 0
     i += MathHelper.ScaleValue(XAxisLabelHeight, XAxisTitleHeight, ContourPlot.Axis(1).DataTickLength)
@@ -927,7 +927,7 @@ Partial Module ContourRenderer
     'Save the exact axis locations
     'Based on the crossing line coordinate
     ContourPlot.Meta.AxisExactLoc(0) = _
-    AxisGeometry.CalcExactAxisLoc(ContourPlot.Axis(0).CrossesAxis, _
+    AxisGeometry.AxisLineLoc(ContourPlot.Axis(0).CrossesAxis, _
          ContourPlot.Axis(0).ScaleOpposite, _
          ContourPlot.Axis(0).LogBaseIdOpposite, _
          ContourPlot.Meta.AxisLineLoc(0), _
@@ -939,7 +939,7 @@ Partial Module ContourRenderer
     ' transform, since its position is a horizontal coordinate. Meta.Intercept and Meta.Slope are
     ' read as they stand, and this method does not update them.
     ContourPlot.Meta.AxisExactLoc(1) = _
-    AxisGeometry.CalcExactAxisLoc(ContourPlot.Axis(1).CrossesAxis, _
+    AxisGeometry.AxisLineLoc(ContourPlot.Axis(1).CrossesAxis, _
          ContourPlot.Axis(1).ScaleOpposite, _
          ContourPlot.Axis(1).LogBaseIdOpposite, _
          ContourPlot.Meta.AxisLineLoc(1), _
@@ -949,7 +949,7 @@ Partial Module ContourRenderer
 
     ' Horizontal axes use the iY transform, since their position is a vertical coordinate.
     ContourPlot.Meta.AxisExactLoc(2) = _
-    AxisGeometry.CalcExactAxisLoc(ContourPlot.Axis(2).CrossesAxis, _
+    AxisGeometry.AxisLineLoc(ContourPlot.Axis(2).CrossesAxis, _
          ContourPlot.Axis(2).ScaleOpposite, _
          ContourPlot.Axis(2).LogBaseIdOpposite, _
          ContourPlot.Meta.AxisLineLoc(2), _
@@ -958,7 +958,7 @@ Partial Module ContourRenderer
          ContourPlot.Meta.Slope(ContourPlot.Meta.iY))
 
     ContourPlot.Meta.AxisExactLoc(3) = _
-    AxisGeometry.CalcExactAxisLoc(ContourPlot.Axis(3).CrossesAxis, _
+    AxisGeometry.AxisLineLoc(ContourPlot.Axis(3).CrossesAxis, _
          ContourPlot.Axis(3).ScaleOpposite, _
          ContourPlot.Axis(3).LogBaseIdOpposite, _
          ContourPlot.Meta.AxisLineLoc(3), _

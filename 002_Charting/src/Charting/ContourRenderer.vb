@@ -86,8 +86,8 @@ Friend Sub RenderContour( _
       gr.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias
       gr.TextRenderingHint = CType(ReportSettings.CONST_TEXT_RENDERING_HINT, System.Drawing.Text.TextRenderingHint)
 
-      AxisRangeCalculator.SetOverallScale(e.Axis(2), e.Axis(0))
-      AxisRangeCalculator.SetOverallScale(e.Axis(3), e.Axis(1))
+      AxisRangeCalculator.LinkAxes(e.Axis(2), e.Axis(0))
+      AxisRangeCalculator.LinkAxes(e.Axis(3), e.Axis(1))
 
       ' Initialize the axes
       ChartAxisHelpers.InitAxis(2, e.Axis(2))
@@ -210,10 +210,10 @@ Friend Sub RenderContour( _
       e.PlotData.LogScale(e.PlotData.iY) = e.Axis(0).Scale
 
       ' Set up the breaks IF AUTO
-      AxisRangeCalculator.SetAxisScale(e.Axis(2), e.Axis(3), datamin, datamax)
-      AxisRangeCalculator.SetAxisScale(e.Axis(0), e.Axis(1), lowery, uppery)
+      AxisRangeCalculator.SetAxisRange(e.Axis(2), e.Axis(3), datamin, datamax)
+      AxisRangeCalculator.SetAxisRange(e.Axis(0), e.Axis(1), lowery, uppery)
       ' The Z axis has no partner, so it is passed as both axes of the pair.
-      AxisRangeCalculator.SetAxisScale(e.ZAxis, e.ZAxis, lowerz, upperz)
+      AxisRangeCalculator.SetAxisRange(e.ZAxis, e.ZAxis, lowerz, upperz)
 
 
       ' Format the labels
@@ -400,14 +400,14 @@ Friend Sub RenderContour( _
       End If
 
       ' Determine the intercept and slope of the axis scales
-      AxisGeometry.SetInterceptSlope(e.Meta.Min(e.Meta.iY), _
+      AxisGeometry.ComputeSlopeIntercept(e.Meta.Min(e.Meta.iY), _
          e.Meta.Max(e.Meta.iY), _
          e.Meta.AxisLoc(3), _
          e.Meta.AxisLoc(2), _
          e.Meta.Intercept(e.Meta.iY), _
          e.Meta.Slope(e.Meta.iY))
 
-      AxisGeometry.SetInterceptSlope(e.Meta.Min(e.Meta.iX), _
+      AxisGeometry.ComputeSlopeIntercept(e.Meta.Min(e.Meta.iX), _
           e.Meta.Max(e.Meta.iX), _
           e.Meta.AxisLoc(0), _
           e.Meta.AxisLoc(1), _

@@ -77,8 +77,8 @@ Partial Module KMPlotHelpers
             End If
         End With
 
-        i = GeometryUtil.DisplayTickCount(d.Axis(2).TickMajor)
-        j = GeometryUtil.DisplayTickCount(d.Axis(2).TickMinor)
+        i = GeometryUtil.GetTic(d.Axis(2).TickMajor)
+        j = GeometryUtil.GetTic(d.Axis(2).TickMinor)
         d.Axis(2).DataTickLength = 0
         d.Meta.AxisLoc(2) = d.Meta.AxisLoc(2) + MathHelper.TickAxisExtent(i, j, d.Axis(2).DataTickLength)
 
@@ -108,8 +108,8 @@ Partial Module KMPlotHelpers
 
         If d.Axis(3).Line.Active <> 0 Then ir = CInt(ir + d.Axis(3).Line.Group(0).Style.Width / 2)
 
-        i = GeometryUtil.DisplayTickCount(d.Axis(3).TickMajor)
-        j = GeometryUtil.DisplayTickCount(d.Axis(3).TickMinor)
+        i = GeometryUtil.GetTic(d.Axis(3).TickMajor)
+        j = GeometryUtil.GetTic(d.Axis(3).TickMinor)
         d.Axis(3).DataTickLength = 0
         ir = ir + MathHelper.TickAxisExtent(i, j, d.Axis(3).DataTickLength)
 
@@ -206,8 +206,8 @@ Partial Module KMPlotHelpers
             End If
         End With
 
-        i = GeometryUtil.DisplayTickCount(d.Axis(0).TickMajor)
-        j = GeometryUtil.DisplayTickCount(d.Axis(0).TickMinor)
+        i = GeometryUtil.GetTic(d.Axis(0).TickMajor)
+        j = GeometryUtil.GetTic(d.Axis(0).TickMinor)
 
         d.Axis(0).DataTickLength = 0
 
@@ -226,8 +226,8 @@ Partial Module KMPlotHelpers
         jr = jr + d.Meta.iExtend(1)
         d.Meta.AxisLineLoc(1) = jr
 
-        i = GeometryUtil.DisplayTickCount(d.Axis(1).TickMajor)
-        j = GeometryUtil.DisplayTickCount(d.Axis(1).TickMinor)
+        i = GeometryUtil.GetTic(d.Axis(1).TickMajor)
+        j = GeometryUtil.GetTic(d.Axis(1).TickMinor)
         d.Axis(1).DataTickLength = 0
         jr = jr + MathHelper.TickAxisExtent(i, j, d.Axis(1).DataTickLength)
 
@@ -459,19 +459,19 @@ Partial Module KMPlotHelpers
         d.Legend.Top = d.Legend.Top - d.Legend.ShiftV
         d.Legend.Left = d.Legend.Left + d.Legend.ShiftH
         ' DETERMINE EXACT POSITIONS
-        d.Meta.AxisExactLoc(0) = AxisGeometry.AxisExactLocationGraphic(d.Axis(0).CrossesAxis, d.Axis(0).ScaleOpposite,
+        d.Meta.AxisExactLoc(0) = AxisGeometry.AxisLineLoc(d.Axis(0).CrossesAxis, d.Axis(0).ScaleOpposite,
                                  d.Axis(0).LogBaseIdOpposite, d.Meta.AxisLineLoc(0),
                                  d.Meta.AxisLineLoc(1), d.Meta.Intercept(d.Meta.XIndex), d.Meta.Slope(d.Meta.XIndex))
         ' Left and right axes use the XIndex mapping and top and bottom the YIndex mapping. Each
         ' call takes its own line position and the opposite one, so all four AxisLineLoc values
         ' must be set first.
-        d.Meta.AxisExactLoc(1) = AxisGeometry.AxisExactLocationGraphic(d.Axis(1).CrossesAxis, d.Axis(1).ScaleOpposite,
+        d.Meta.AxisExactLoc(1) = AxisGeometry.AxisLineLoc(d.Axis(1).CrossesAxis, d.Axis(1).ScaleOpposite,
                                  d.Axis(1).LogBaseIdOpposite, d.Meta.AxisLineLoc(1),
                                  d.Meta.AxisLineLoc(0), d.Meta.Intercept(d.Meta.XIndex), d.Meta.Slope(d.Meta.XIndex))
-        d.Meta.AxisExactLoc(2) = AxisGeometry.AxisExactLocationGraphic(d.Axis(2).CrossesAxis, d.Axis(2).ScaleOpposite,
+        d.Meta.AxisExactLoc(2) = AxisGeometry.AxisLineLoc(d.Axis(2).CrossesAxis, d.Axis(2).ScaleOpposite,
                                  d.Axis(2).LogBaseIdOpposite, d.Meta.AxisLineLoc(2),
                                  d.Meta.AxisLineLoc(3), d.Meta.Intercept(d.Meta.YIndex), d.Meta.Slope(d.Meta.YIndex))
-        d.Meta.AxisExactLoc(3) = AxisGeometry.AxisExactLocationGraphic(d.Axis(3).CrossesAxis, d.Axis(3).ScaleOpposite,
+        d.Meta.AxisExactLoc(3) = AxisGeometry.AxisLineLoc(d.Axis(3).CrossesAxis, d.Axis(3).ScaleOpposite,
                                  d.Axis(3).LogBaseIdOpposite, d.Meta.AxisLineLoc(3),
                                  d.Meta.AxisLineLoc(2), d.Meta.Intercept(d.Meta.YIndex), d.Meta.Slope(d.Meta.YIndex))
 
