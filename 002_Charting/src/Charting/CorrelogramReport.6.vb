@@ -48,7 +48,7 @@ Partial Friend NotInheritable Class CorrelogramReport
             ReportPrinter.WriteCell(LastIndex, 0, Covariance(1, LastIndex + 1), CellWidth, Covariance(0, LastIndex + 1), CellWidth, Cache(1), CellWidth, Cache(2), CellWidth, Cache(3), CellWidth, Cache(4), CellWidth, Document)
             ' A full page resets PageIndex and clears Bin, so the heading is repeated before the
             ' next row.
-            If Tolerances.PageLayout.LineCount >= Tolerances.PageLayout.MaxHeight Then
+            If Tolerances.PageLayout.LineCount >= ReportSettings.LayoutSettings.MaxCount Then
                 Tolerances.PageLayout.PageIndex = -1
                 Bin = 0
             End If
@@ -166,7 +166,7 @@ Partial Friend NotInheritable Class CorrelogramReport
         MaterialPrint.MatFormat = 1
         MaterialPrint.NumRows = MatrixSize
         MaterialPrint.NumColumns = MatrixSize
-        MaterialPrint.MaxRows = Tolerances.PageLayout.MaxHeight
+        MaterialPrint.MaxRows = ReportSettings.LayoutSettings.MaxCount
         MaterialPrint.MaxColumns = 6
         MaterialPrint.LabelRuler = Rulers(10)
         MaterialPrint.DataRuler = Rulers(11)

@@ -54,14 +54,14 @@ Partial Friend NotInheritable Class DataAnalyzer
                 ReportPrinter.WriteCell(SampleIndex, 0, CStr(Ranks(SampleIndex)), ObservationCount, FormatHelpers.FormatNumber(PartialSums(SampleIndex), ResourceStrings.GetString(804256)), ObservationCount, ReportTitle, 0, HeKind)
                 ' Resetting StepCount at the page height or at EndRow makes the next row start a
                 ' new page with headers. In mode 2 the table is also ended here.
-                If StepCount = Tolerances.PageLayout.MaxHeight Or SampleIndex = EndRow Then
+                If StepCount = ReportSettings.LayoutSettings.MaxCount Or SampleIndex = EndRow Then
                     StepCount = 0
                     ReportPrinter.EndTable(HeKind)
                 End If
             Else
                 ReportTitle = FormatHelpers.BuildLevelBar(Centroids(SampleIndex), 100, 30)
                 ReportPrinter.WriteCell(CStr(SortedIndices(SampleIndex)), 0, SampleIndex, ObservationCount, FormatHelpers.FormatNumber(Centroids(SampleIndex), ResourceStrings.GetString(804256)), ObservationCount, ReportTitle, 0, HeKind)
-                If StepCount = Tolerances.PageLayout.MaxHeight Or SampleIndex = EndRow Then
+                If StepCount = ReportSettings.LayoutSettings.MaxCount Or SampleIndex = EndRow Then
                     StepCount = 0
                 End If
             End If
@@ -144,7 +144,7 @@ Partial Friend NotInheritable Class DataAnalyzer
 
             ReportPrinter.WriteCell(CategoryNames(SampleIndex), 0, ColumnValues(1), ObservationCount, ColumnValues(2), ObservationCount, ColumnValues(3), ObservationCount, ColumnValues(4), ObservationCount, ColumnValues(5), ObservationCount, ColumnValues(6), ObservationCount, HeKind)
 
-            If StepCount = Tolerances.PageLayout.MaxHeight Or SampleIndex = VariableTotal Then
+            If StepCount = ReportSettings.LayoutSettings.MaxCount Or SampleIndex = VariableTotal Then
                 StepCount = 0
             End If
 

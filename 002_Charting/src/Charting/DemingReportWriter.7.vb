@@ -79,10 +79,10 @@ Partial Friend NotInheritable Class DemingReportWriter
 
             For row = 1 To CInt(.N)
 
-                ' Once the layout line count passes MaxHeight, the title and the three header rows
+                ' Once the layout line count passes the page's MaxCount, the title and the three header rows
                 ' are printed again before the next point, so every page of the table starts with
                 ' headers.
-                If Tolerances.PageLayout.LineCount > Tolerances.PageLayout.MaxHeight Then WriteGroupTitle(d)
+                If Tolerances.PageLayout.LineCount > ReportSettings.LayoutSettings.MaxCount Then WriteGroupTitle(d)
                 _rowValues(1) = .Row(row)
                 _rowValues(2) = FormatHelpers.FormatNumber(.XData(row), _numberFormat.Mean)
                 _rowValues(3) = FormatHelpers.FormatNumber(.YData(row), _numberFormat.Mean)
@@ -169,7 +169,7 @@ Partial Friend NotInheritable Class DemingReportWriter
                 ' new header block.
                 If .Active <> 1 Then Continue For
 
-                If Tolerances.PageLayout.LineCount > Tolerances.PageLayout.MaxHeight Then WriteHeaderBlock()
+                If Tolerances.PageLayout.LineCount > ReportSettings.LayoutSettings.MaxCount Then WriteHeaderBlock()
 
                 _rowValues(1) = .Name
                 _rowValues(2) = Tolerances.ColumnLabels(.FCol)

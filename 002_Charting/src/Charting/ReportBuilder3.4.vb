@@ -106,7 +106,7 @@ Partial Friend NotInheritable Class ReportBuilder3
             ReportPrinter.WriteCell(_axisLabel, 0, _htmlHeader, 0, MeanRow(ColumnIndex2), DoubleSpacing, ScaleVector(ColumnIndex2), DoubleSpacing, CriterionLimit, DoubleSpacing, Header)
 
             'To account for long lists
-            If Tolerances.PageLayout.LineCount >= Tolerances.PageLayout.MaxHeight And ColumnIndex2 < PredictorCount Then HeaderPending = 0
+            If Tolerances.PageLayout.LineCount >= ReportSettings.LayoutSettings.MaxCount And ColumnIndex2 < PredictorCount Then HeaderPending = 0
         Next ColumnIndex2
         ReportPrinter.Commit(Header)
         EndSection()
@@ -146,7 +146,7 @@ Partial Friend NotInheritable Class ReportBuilder3
 
         PrintSettings.NumRows = BlockRowStart
         PrintSettings.NumColumns = BlockColStart
-        PrintSettings.MaxRows = Tolerances.PageLayout.MaxHeight
+        PrintSettings.MaxRows = ReportSettings.LayoutSettings.MaxCount
         PrintSettings.BoldRowLabels = 1
         PrintSettings.MaxColumns = 5
         PrintSettings.LabelRuler = Rulers(8)
@@ -226,7 +226,7 @@ Partial Friend NotInheritable Class ReportBuilder3
             ReportPrinter.WriteCell(Cells(1), 0, Cells(2), DoubleSpacing, Cells(3), DoubleSpacing, Cells(4), DoubleSpacing, Cells(5), DoubleSpacing, Cells(6), DoubleSpacing, Cells(7), DoubleSpacing, Cells(8), DoubleSpacing, Header)
 
             'To account for long lists
-            If Tolerances.PageLayout.LineCount >= Tolerances.PageLayout.MaxHeight And ColumnCounter < HalfColumnCount Then HeaderPending = 0
+            If Tolerances.PageLayout.LineCount >= ReportSettings.LayoutSettings.MaxCount And ColumnCounter < HalfColumnCount Then HeaderPending = 0
         Next ColumnCounter
         ' The closing note follows the last row and is committed with it.
         ReportPrinter.WriteCell(Messages(61), 0, Header)

@@ -107,9 +107,9 @@ Partial Module ReportPrinter
             ' The first picture alone sets the row height that every later fit check uses.
             he.WmfName = wmfNames(1)
             ScalePictureToPage(he)
-            ' Row height in twips plus a margin of 4. For example, a PictureHeight of 10 at 20
-            ' twips per point gives 204.
-            Tolerances.PageLayout.ColumnCount = CInt(he.PictureHeight * Tolerances.PageLayout.TwipsPerPoint + 4)
+            ' Row height in lines plus a margin of 4: the picture's height in inches at the page's
+            ' lines per inch (TwipsPerPoint). For example, a PictureHeight of 3 at 6 gives 22.
+            Tolerances.PageLayout.ColumnCount = CInt(he.PictureHeight * ReportSettings.LayoutSettings.TwipsPerPoint + 4)
             ' The first ruler is applied only while the title ruler is still unset. Later sections
             ' keep the title ruler they already have.
             If he.TitleRuler.Style Is Nothing Then
@@ -171,10 +171,10 @@ Partial Module ReportPrinter
                         ApplyTabsToSelection(rulers(rulerIndex), he)
                         ' Fit checks run only at the end of a row with more pictures to come. A
                         ' break is never added after the final row. For example, with LineCount
-                        ' 700, row height 204 and MaxHeight 900, the next row would overflow, so
+                        ' 40, row height 22 and MaxCount 54 lines, the next row would overflow, so
                         ' PrintReport runs first.
                         If he.AfterLF = 1 And pictureIndex < pictureCount Then
-                            If Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > Tolerances.PageLayout.MaxHeight Then
+                            If Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
                                 PrintReport(he)
                             End If
                         End If
@@ -208,7 +208,7 @@ Partial Module ReportPrinter
                         InsertPicture(he)
                         ApplyTabsToSelection(rulers(rulerIndex), he)
                         If he.AfterLF = 1 And pictureIndex < pictureCount Then
-                            If Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > Tolerances.PageLayout.MaxHeight Then
+                            If Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
                                 PrintReport(he)
                             End If
                         End If
@@ -222,7 +222,7 @@ Partial Module ReportPrinter
                         InsertPicture(he)
                         ApplyTabsToSelection(rulers(rulerIndex), he)
                         If he.AfterLF = 1 And pictureIndex < pictureCount Then
-                            If Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > Tolerances.PageLayout.MaxHeight Then
+                            If Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
                                 PrintReport(he)
                             End If
                         End If
@@ -251,7 +251,7 @@ Partial Module ReportPrinter
                         InsertPicture(he)
                         ApplyTabsToSelection(rulers(rulerIndex), he)
                         If he.AfterLF = 1 And pictureIndex < pictureCount Then
-                            If Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > Tolerances.PageLayout.MaxHeight Then
+                            If Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
                                 PrintReport(he)
                             End If
                         End If
@@ -259,7 +259,7 @@ Partial Module ReportPrinter
             End Select
             ' Commits only for a titled section that still leaves more than two lines below the
             ' page limit.
-            If Tolerances.PageLayout.LineCount + 2 < Tolerances.PageLayout.MaxHeight Then
+            If Tolerances.PageLayout.LineCount + 2 < ReportSettings.LayoutSettings.MaxCount Then
                 If title <> "" Then
                     Commit(he)
                 End If

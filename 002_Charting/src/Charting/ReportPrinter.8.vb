@@ -21,7 +21,7 @@ Partial Module ReportPrinter
 		' ColumnCount is the row height used for every page-break check and for every row advance
 		' in InsertPicture. It comes from the first picture only, so rows of taller later pictures
 		' are still counted at this height.
-		Tolerances.PageLayout.ColumnCount = mCurrentWmfStruct.PictureHeight * Tolerances.PageLayout.TwipsPerPoint + 0.5
+		Tolerances.PageLayout.ColumnCount = mCurrentWmfStruct.PictureHeight * ReportSettings.LayoutSettings.TwipsPerPoint + 0.5
 
         ' The title ruler is set only once per structure. Because the structure is passed by
         ' reference, the caller keeps TitleRuler and later calls skip this step.
@@ -89,8 +89,8 @@ Partial Module ReportPrinter
 						ApplyTabsToSelection(SectionStyle(textPosition), mCurrentWmfStruct)
                         ' A page break is considered only at the end of a row, never after the
                         ' last picture. PrintReport runs when adding one more row height to the
-                        ' used height would pass MaxHeight.
-                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > Tolerances.PageLayout.MaxHeight Then
+                        ' used height would pass MaxCount.
+                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
                             PrintReport(mCurrentWmfStruct)
                         End If
 					Next wordsCounter
@@ -116,7 +116,7 @@ Partial Module ReportPrinter
 						InsertPicture(mCurrentWmfStruct)
 						
 						ApplyTabsToSelection(SectionStyle(textPosition), mCurrentWmfStruct)
-                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > Tolerances.PageLayout.MaxHeight Then
+                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
                             PrintReport(mCurrentWmfStruct)
                         End If
 
@@ -142,7 +142,7 @@ Partial Module ReportPrinter
 						InsertPicture(mCurrentWmfStruct)
 						
 						ApplyTabsToSelection(SectionStyle(textPosition), mCurrentWmfStruct)
-                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > Tolerances.PageLayout.MaxHeight Then
+                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
                             PrintReport(mCurrentWmfStruct)
                         End If
 
@@ -168,7 +168,7 @@ Partial Module ReportPrinter
 						InsertPicture(mCurrentWmfStruct)
 						
 						ApplyTabsToSelection(SectionStyle(textPosition), mCurrentWmfStruct)
-                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > Tolerances.PageLayout.MaxHeight Then
+                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
                             PrintReport(mCurrentWmfStruct)
                         End If
 
@@ -194,7 +194,7 @@ Partial Module ReportPrinter
 						InsertPicture(mCurrentWmfStruct)
 						
 						ApplyTabsToSelection(SectionStyle(textPosition), mCurrentWmfStruct)
-                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > Tolerances.PageLayout.MaxHeight Then
+                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
                             PrintReport(mCurrentWmfStruct)
                         End If
 
@@ -220,7 +220,7 @@ Partial Module ReportPrinter
 						InsertPicture(mCurrentWmfStruct)
 						
 						ApplyTabsToSelection(SectionStyle(textPosition), mCurrentWmfStruct)
-                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > Tolerances.PageLayout.MaxHeight Then
+                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
                             PrintReport(mCurrentWmfStruct)
                         End If
 
@@ -246,7 +246,7 @@ Partial Module ReportPrinter
 						InsertPicture(mCurrentWmfStruct)
 						
 						ApplyTabsToSelection(SectionStyle(textPosition), mCurrentWmfStruct)
-                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > Tolerances.PageLayout.MaxHeight Then
+                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
                             PrintReport(mCurrentWmfStruct)
                         End If
 
@@ -272,7 +272,7 @@ Partial Module ReportPrinter
 						InsertPicture(mCurrentWmfStruct)
 						
 						ApplyTabsToSelection(SectionStyle(textPosition), mCurrentWmfStruct)
-                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > Tolerances.PageLayout.MaxHeight Then
+                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
                             PrintReport(mCurrentWmfStruct)
                         End If
 
@@ -298,7 +298,7 @@ Partial Module ReportPrinter
 						InsertPicture(mCurrentWmfStruct)
 						
 						ApplyTabsToSelection(SectionStyle(textPosition), mCurrentWmfStruct)
-                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > Tolerances.PageLayout.MaxHeight Then
+                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
                             PrintReport(mCurrentWmfStruct)
                         End If
 
@@ -324,7 +324,7 @@ Partial Module ReportPrinter
 						InsertPicture(mCurrentWmfStruct)
 						
 						ApplyTabsToSelection(SectionStyle(textPosition), mCurrentWmfStruct)
-                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > Tolerances.PageLayout.MaxHeight Then
+                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
                             PrintReport(mCurrentWmfStruct)
                         End If
 
@@ -339,7 +339,7 @@ Partial Module ReportPrinter
 						InsertPicture(mCurrentWmfStruct)
 						
 						ApplyTabsToSelection(SectionStyle(textPosition), mCurrentWmfStruct)
-                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > Tolerances.PageLayout.MaxHeight Then
+                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
                             PrintReport(mCurrentWmfStruct)
                         End If
 
@@ -619,7 +619,7 @@ Partial Module ReportPrinter
 
             If d.AfterLF = 1 Then
                 ' LineCount grows by one row height only when a row ends. InsertPictures compares
-                ' it with MaxHeight to decide whether to call PrintReport before the next row.
+                ' it with MaxCount to decide whether to call PrintReport before the next row.
                 Tolerances.PageLayout.LineCount = Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount
                 WriteCell(ResourceStrings.GetString(509393), 0, d)
             End If
