@@ -7,8 +7,6 @@ Namespace BRAVATRO
 Partial Public NotInheritable Class SymbolFormatFrm
     Inherits System.Windows.Forms.Form
 
-    Friend UseSingleBase As Boolean
-    Private _formatButtons() As SplitButton
 
     Private Sub HandleToolStripClick(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim i As Integer
@@ -49,7 +47,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                         End If
                     Next i
                     ' The sample is drawn once, after every group has been replaced.
-                    DrawSample()
+                    DoDraw()
 
                 Case btnOpenExistingRenlevoScreen.Name
                     OpenFileDialog1 = New OpenFileDialog()
@@ -69,8 +67,8 @@ Partial Public NotInheritable Class SymbolFormatFrm
                             Using myTextReader As New StreamReader(.FileName)
                                 MyFileData = myTextReader.ReadToEnd()
                                 ' The file holds encoded text and must be decoded before parsing.
-                                ' It is written by SymbolFileCodec.EncodeText in the save branch.
-                                TempCurrentSymbol.ParseSymbol(SymbolFileCodec.DecodeText(MyFileData))
+                                ' It is written by SymbolFileCodec.Compress in the save branch.
+                                TempCurrentSymbol.ParseSymbol(SymbolFileCodec.Decompress(MyFileData))
                                 ' The loaded list must supply entries 0 through
                                 ' LastGraphElementIndex.
                                 For i = 0 To ReportSettings.LastGraphElementIndex
@@ -84,7 +82,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                                         End If
                                     End If
                                 Next i
-                                DrawSample()
+                                DoDraw()
                             End Using
                         End If
                     End With
@@ -121,7 +119,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                                 For i = 0 To TempSymbolGroups.Count2
                                     TempSymbolGroups.Symbols2(i) = CType(SymbolGroups.Group(i).Clone(), SymbolStructure)
                                 Next i
-                                mySreamWriter.Write(SymbolFileCodec.EncodeText(TempSymbolGroups.Serialize()))
+                                mySreamWriter.Write(SymbolFileCodec.Compress(TempSymbolGroups.Serialize()))
                             End Using
                         End If
                     End With
@@ -145,7 +143,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                             End If
                         End If
                     Next i
-                    DrawSample()
+                    DoDraw()
 
                 Case btnOpenExistingRenlevoFillFormatScreen.Name
                     OpenFileDialog2 = New OpenFileDialog()
@@ -162,7 +160,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                             ReportSettings.GeneralDataDirectory = FileHelpers.GetParentPath(.FileName)
                             Using reader As New StreamReader(.FileName)
                                 MyFileData = reader.ReadToEnd()
-                                TempFunctions.ParseText(SymbolFileCodec.DecodeText(MyFileData))
+                                TempFunctions.ParseText(SymbolFileCodec.Decompress(MyFileData))
                                 For i = 0 To ReportSettings.LastGraphElementIndex
                                     SymbolGroups.Grp = i
                                     ' Only Fill is replaced here. The shape and other symbol
@@ -179,7 +177,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                                         End If
                                     End If
                                 Next i
-                                DrawSample()
+                                DoDraw()
                             End Using
                         End If
                     End With
@@ -207,7 +205,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                                 For i = 0 To TempFills.ItemCount
                                     TempFills.Fills(i) = CType(SymbolGroups.Group(i).Fill.Clone(), FillStructure)
                                 Next i
-                                mySreamWriter.Write(SymbolFileCodec.EncodeText(TempFills.Serialize()))
+                                mySreamWriter.Write(SymbolFileCodec.Compress(TempFills.Serialize()))
                             End Using
                         End If
                     End With
@@ -226,21 +224,21 @@ Partial Public NotInheritable Class SymbolFormatFrm
         If CType(sender, RadioButton).Checked Then
             ' All three panels are hidden first, so exactly one stays visible for the chosen
             ' format source.
-            GroupBox2.Visible = False
-            GroupBox3.Visible = False
-            GroupBox4.Visible = False
+            SingleBasePanel.Visible = False
+            MultiplePanel.Visible = False
+            GroupFormatPanel.Visible = False
             Select Case CType(sender, RadioButton).Name
-                Case radSingleBase.Name
-                    GroupBox2.Visible = True
+                Case SingleBaseRadio.Name
+                    SingleBasePanel.Visible = True
                     SymbolGroups.FormatSource = Enums._ObjectFormatSource.SingleBase
-                Case radMultiple.Name
-                    GroupBox3.Visible = True
+                Case MutipleRadio.Name
+                    MultiplePanel.Visible = True
                     SymbolGroups.FormatSource = Enums._ObjectFormatSource.Multiple
-                Case radGroup.Name
-                    GroupBox4.Visible = True
+                Case UseGroupPropsRadio.Name
+                    GroupFormatPanel.Visible = True
                     SymbolGroups.FormatSource = Enums._ObjectFormatSource.Group
             End Select
-            DrawSample()
+            DoDraw()
         End If
     End Sub
 
@@ -260,7 +258,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
             LineRenderer.ApplyPresetSymbol(ComboBox1.SelectedIndex + 1, SymbolGroups.Group(SymbolGroups.Grp))
             AxisRangeCalculator.DrawSymbolImage(3, LineRenderer.GetCurrentSymbol(SymbolGroups), _formatButtons(SymbolGroups.Grp).Image)
         End If
-        DrawSample()
+        DoDraw()
     End Sub
 End Class
 End Namespace
