@@ -107,8 +107,8 @@ Partial Module BootstrapLimits
 
         Dim j1, Group, VarIndex, i1, J2, Ztr, FEnd1 As Integer
         context.Uvn = 0
-        context.NVars = 1
-        context.NGroups = 2
+        context.VarCount = 1
+        context.GroupCount = 2
         Dim Temp As Double
         Dim N1, N2 As Integer
         Dim Nt As Double
@@ -117,64 +117,64 @@ Partial Module BootstrapLimits
         N2 = count2
         ' Index 0 holds the combined groups, and indices 1 and 2 hold the separate groups.
         ReDim context.Groups(2)
-        ReDim context.Vnv(context.NVars)
-        For i1 = 0 To context.NGroups
-            ReDim context.Groups(i1).Mean(context.NVars)
-            ReDim context.Groups(i1).Vc(context.NVars, context.NVars)
-            ReDim context.Groups(i1).Ss(context.NVars, context.NVars)
+        ReDim context.Vnv(context.VarCount)
+        For i1 = 0 To context.GroupCount
+            ReDim context.Groups(i1).Mean(context.VarCount)
+            ReDim context.Groups(i1).Vc(context.VarCount, context.VarCount)
+            ReDim context.Groups(i1).Ss(context.VarCount, context.VarCount)
         Next i1
         context.Groups(1).N = N1
         context.Groups(2).N = N2
         context.Groups(0).N = N1 + N2
-        context.Nto = N1 + N2
+        context.ObsCount = N1 + N2
         Dim GVal() As StatTypes.GroupEntry
-        ReDim GVal(context.Nto)
+        ReDim GVal(context.ObsCount)
         Dim Nt2 As Integer
         Nt2 = 0
         For j1 = 1 To N1
             Nt2 = Nt2 + 1
-            ReDim GVal(Nt2).X(1)
-            GVal(Nt2).X(1) = values1(j1)
+            ReDim GVal(Nt2).Values(1)
+            GVal(Nt2).Values(1) = values1(j1)
             GVal(Nt2).Gr = 1
             context.Groups(1).Mean(1) = context.Groups(1).Mean(1) + values1(j1)
             context.Groups(0).Mean(1) = context.Groups(0).Mean(1) + values1(j1)
         Next j1
         For j1 = 1 To N2
             Nt2 = Nt2 + 1
-            ReDim GVal(Nt2).X(1)
+            ReDim GVal(Nt2).Values(1)
             ' The shift is added only to group 2, so that group's mean moves by shift. Values 1
             ' and 3 with shift 2 give a mean of 4.
-            GVal(Nt2).X(1) = values2(j1) + shift
+            GVal(Nt2).Values(1) = values2(j1) + shift
             GVal(Nt2).Gr = 2
-            context.Groups(2).Mean(1) = context.Groups(2).Mean(1) + GVal(Nt2).X(1)
-            context.Groups(0).Mean(1) = context.Groups(0).Mean(1) + GVal(Nt2).X(1)
+            context.Groups(2).Mean(1) = context.Groups(2).Mean(1) + GVal(Nt2).Values(1)
+            context.Groups(0).Mean(1) = context.Groups(0).Mean(1) + GVal(Nt2).Values(1)
         Next j1
         'Calculate The Mean Values
-        For Ztr = 0 To context.NGroups
+        For Ztr = 0 To context.GroupCount
             If context.Groups(Ztr).N > 0 Then
-                For J2 = 1 To context.NVars
+                For J2 = 1 To context.VarCount
                     context.Groups(Ztr).Mean(J2) = context.Groups(Ztr).Mean(J2) / context.Groups(Ztr).N
                 Next J2
             End If
         Next Ztr
         'Calculate The Sum Squares Matrices
         Dim Xr() As Double
-        ReDim Xr(context.NVars)
-        For FEnd1 = 1 To context.Nto
+        ReDim Xr(context.VarCount)
+        For FEnd1 = 1 To context.ObsCount
             If (FEnd1 Mod 200 = 0) Then
                 AppHelpers.Tick()
             End If
             With GVal(FEnd1)
-                For Group = 1 To context.NVars
+                For Group = 1 To context.VarCount
                     ' Each value is centred on its own group's mean, so the group 0 sums form the
                     ' pooled within-group matrix rather than the total one.
-                    Xr(Group) = MathHelper.SafeAdd(.X(Group), -context.Groups(.Gr).Mean(Group))
+                    Xr(Group) = MathHelper.SafeAdd(.Values(Group), -context.Groups(.Gr).Mean(Group))
                 Next Group
-                For Group = 1 To context.NVars
+                For Group = 1 To context.VarCount
                     Temp = Xr(Group)
                     ' Only the upper triangle is accumulated here. It is mirrored after the
                     ' divisions.
-                    For VarIndex = Group To context.NVars
+                    For VarIndex = Group To context.VarCount
                         Nt = Temp * Xr(VarIndex)
                         context.Groups(.Gr).Ss(Group, VarIndex) = context.Groups(.Gr).Ss(Group, VarIndex) + Nt
                         context.Groups(0).Ss(Group, VarIndex) = context.Groups(0).Ss(Group, VarIndex) + Nt
@@ -182,16 +182,16 @@ Partial Module BootstrapLimits
                 Next Group
             End With
         Next FEnd1
-        For Ztr = 0 To context.NGroups
+        For Ztr = 0 To context.GroupCount
             If Ztr = 0 Then
                 ' The pooled divisor is N1 + N2 - 2; for example, 5 and 7 values give 10. A group
                 ' holding one value gets a divisor of zero.
-                Temp = context.Groups(0).N - context.NGroups
+                Temp = context.Groups(0).N - context.GroupCount
             Else
                 Temp = context.Groups(Ztr).N - 1
             End If
-            For j1 = 1 To context.NVars
-                For i1 = j1 To context.NVars
+            For j1 = 1 To context.VarCount
+                For i1 = j1 To context.VarCount
                     context.Groups(Ztr).Vc(j1, i1) = context.Groups(Ztr).Ss(j1, i1) / Temp
                     context.Groups(Ztr).Vc(i1, j1) = context.Groups(Ztr).Vc(j1, i1)
                     context.Groups(Ztr).Ss(i1, j1) = context.Groups(Ztr).Ss(j1, i1)
@@ -199,9 +199,9 @@ Partial Module BootstrapLimits
             Next j1
         Next Ztr
         AppHelpers.Tick()
-        RunTester.ComputeCovariance(context.NVars, context.Groups, context.Results)
-        RunTester.ComputeInverse(context.NVars, context.Groups, context.Results)
-        RunTester.ComputeProbabilities(context.NVars, context.Groups, context.Results, context.Options)
+        RunTester.ComputeCovariance(context.VarCount, context.Groups, context.Results)
+        RunTester.ComputeInverse(context.VarCount, context.Groups, context.Results)
+        RunTester.ComputeProbabilities(context.VarCount, context.Groups, context.Results, context.Options)
         RunTester.ReportResults(context, GVal, panel)
     End Sub
 
