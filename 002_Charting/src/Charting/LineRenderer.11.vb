@@ -324,6 +324,22 @@ Partial Module LineRenderer
         Dim Line As LineGroupsStructure
         Dim LineAddEnds As LineAddEndsType
 
+        ''' <summary>
+        ''' First use: every part of the lines changes, the fill from the saved groups when the lines are drawn by
+        ''' group (multiType), else from the defaults; one black line with nothing added at its ends.
+        ''' </summary>
+        Friend Sub Initialize(ByVal multiType As Boolean)
+            Initialized = True
+            FillActive = True
+            TransparencyActive = True
+            WidthActive = True
+            StyleActive = True
+            ExtensionsActive = True
+            FillChangeType = If(multiType, _ObjectFillChangeAllType.Groups, _ObjectFillChangeAllType.Defaults)
+            Line.Initialize(If(multiType, _ObjectNumType.Group, _ObjectNumType.One), _LineDirection.Horizontal, 1, Color.Black)
+            LineAddEnds.Initialize(0)
+        End Sub
+
         Private Function ICloneable_Clone() As Object Implements System.ICloneable.Clone
             Return Clone()
         End Function
@@ -362,6 +378,23 @@ Partial Module LineRenderer
         Dim BorderTransparencyActive As Boolean
         Dim FillChangeType As _ObjectFillChangeAllType
         Dim Symbol As SymbolStructure
+
+        ''' <summary>
+        ''' First use: every part of the symbols changes, the fill from the saved groups when there are groups to
+        ''' update (updateSymbols), else from the defaults; a black symbol.
+        ''' </summary>
+        Friend Sub Initialize(ByVal updateSymbols As Boolean)
+            Initialized = True
+            SymbolShapeActive = True
+            SymbolFillActive = True
+            SymbolTransparencyActive = True
+            SymbolSizeActive = True
+            BorderWidthActive = True
+            BorderColorActive = True
+            BorderTransparencyActive = True
+            FillChangeType = If(updateSymbols, _ObjectFillChangeAllType.Groups, _ObjectFillChangeAllType.Defaults)
+            Symbol.Initialize(-3, Color.Black)
+        End Sub
 
 
         Private Function ICloneable_Clone() As Object Implements System.ICloneable.Clone
@@ -481,4 +514,5 @@ Partial Module LineRenderer
     End Sub
 
 End Module
+
 End Namespace
