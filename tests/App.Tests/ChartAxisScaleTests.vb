@@ -17,4 +17,27 @@ Public Class ChartAxisScaleTests
         ' A linear axis keeps them.
         Assert.Equal(-5.0, AxisRangeCalculator.TransformValue(-5, 1, 8))
     End Sub
+
+    <Fact>
+    Public Sub TypedTickListIsReadAsSortedNumbers()
+        ' A major tick list typed as "50, 10;  x 30": the word that is no number is left out.
+        Dim count As Integer
+        Dim values() As Double = Nothing
+        ListParser.cMJSortList("50, 10;  x 30", count, values)
+        Assert.Equal(3, count)
+        Assert.Equal({10.0, 30.0, 50.0}, {values(1), values(2), values(3)})
+    End Sub
+
+    <Fact>
+    Public Sub AxisRangeMapsOntoItsPixelsAndAxisLinesCrossAtTheirValue()
+        ' A value axis 0..50 drawn from pixel 400 (bottom) up to pixel 100: 25 lies at 250.
+        Dim intercept, slope As Double
+        AxisGeometry.ComputeSlopeIntercept(0, 50, 400, 100, intercept, slope)
+        Assert.Equal(250.0, AxisGeometry.ToPixel(25, 25, intercept, slope), 8)
+        ' A vertical axis set to cross this one at 10 stands at pixel 340; with nothing typed it stays at its
+        ' own side, and a value past the other side is kept at that side.
+        Assert.Equal(340, AxisGeometry.AxisLineLoc("10", 1, 8, 400, 100, intercept, slope))
+        Assert.Equal(400, AxisGeometry.AxisLineLoc("", 1, 8, 400, 100, intercept, slope))
+        Assert.Equal(100, AxisGeometry.AxisLineLoc("80", 1, 8, 400, 100, intercept, slope))
+    End Sub
 End Class

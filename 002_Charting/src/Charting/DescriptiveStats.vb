@@ -83,5 +83,26 @@ Partial Friend NotInheritable Class DescriptiveStats
         ' returned early.
         Compute()
     End Sub
+
+    ''' <summary>
+    ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
+    ''' their order (reading and set-up first).
+    ''' </summary>
+    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+        _annotations = Records
+        _panel = Frm
+        ' One pass per displayed column: the column is computed, then its sections are written.
+        For d As Integer = 1 To _passCount
+            ApplyVariableFormat(d)
+            If _errorMessage = "" Then
+                UpdateNodes()
+                BuildTable()
+                BuildReport()
+                BuildPrimaryReport()
+                BuildSecondaryReport()
+            End If
+        Next d
+    End Sub
 End Class
 End Namespace
