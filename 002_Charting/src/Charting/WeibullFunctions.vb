@@ -1155,7 +1155,9 @@ Partial Module WeibullFunctions
 			'---Calculate group variance
 			TTemp = 1 + 2 / (Shape) 'calculate second moment
 			G2 = MathHelper.LogGamma(TTemp)
-			W.Variance = Scale * Scale * (Exp(G2) - G1 * G1)
+			' G1 and G2 are log-gammas: eta^2 * (Gamma(1+2/beta) - Gamma(1+1/beta)^2); beta = 1
+			' gives eta^2.
+			W.Variance = Scale * Scale * (Exp(G2) - Exp(2 * G1))
 			'---Find mode which if the first derivitive of the pdf with respect to x and set equal to zero
 			If Shape > 1 Then
 				' Example: beta = 2 and eta = 1 give 0.707 above the threshold. For beta <= 1 the
