@@ -337,6 +337,9 @@ Partial Public NotInheritable Class ValuesFrm
     Friend WithEvents DataPanel As RENLEVO1.PanelNC
     Friend WithEvents _headingUnderline2 As RENLEVO1.HeadingUnderline
     Friend WithEvents CaptionLabel As System.Windows.Forms.Label
+    Friend WithEvents FirstValueEdit As RENLEVO1.LabeledEditNC
+    Friend WithEvents SecondValueEdit As RENLEVO1.LabeledEditNC
+    Friend WithEvents ThirdValueEdit As RENLEVO1.LabeledEditNC
     Friend WithEvents DataRadio As RENLEVO1.RadioButtonNC
     Friend WithEvents ConstantRadio As RENLEVO1.RadioButtonNC
 
@@ -490,6 +493,19 @@ Partial Public NotInheritable Class ValuesFrm
         Me.CaptionLabel.Location = New System.Drawing.Point(8, 88)
         Me.CaptionLabel.AutoSize = True
         Me.SplitContainer1.Panel1.Controls.Add(Me.CaptionLabel)
+        ' The captions of the value fields, which ChartHelpers.EditValueGroups retitles for indexes 1 and 2.
+        Me.FirstValueEdit = New RENLEVO1.LabeledEditNC()
+        Me.FirstValueEdit.Name = "FirstValueEdit"
+        Me.FirstValueEdit.Bounds = New System.Drawing.Rectangle(8, 108, 80, 20)
+        Me.SecondValueEdit = New RENLEVO1.LabeledEditNC()
+        Me.SecondValueEdit.Name = "SecondValueEdit"
+        Me.SecondValueEdit.Bounds = New System.Drawing.Rectangle(8, 130, 80, 20)
+        Me.ThirdValueEdit = New RENLEVO1.LabeledEditNC()
+        Me.ThirdValueEdit.Name = "ThirdValueEdit"
+        Me.ThirdValueEdit.Bounds = New System.Drawing.Rectangle(8, 152, 80, 20)
+        Me.SplitContainer1.Panel1.Controls.Add(Me.FirstValueEdit)
+        Me.SplitContainer1.Panel1.Controls.Add(Me.SecondValueEdit)
+        Me.SplitContainer1.Panel1.Controls.Add(Me.ThirdValueEdit)
         Me.ConstantPanel.Dock = System.Windows.Forms.DockStyle.Fill
         Me.DataPanel.Dock = System.Windows.Forms.DockStyle.Fill
         Me.DataPanel.AutoScroll = True
