@@ -37,12 +37,12 @@ Partial Public NotInheritable Class SymbolFormatFrm
                             ' Single-base mode restores from DefaultSymbols and draws with
                             ' DrawSymbolImage. The other mode uses TIFFDefaultSymbols and
                             ' DrawSymbolImageAlt.
-                            SymbolGroups.Group(i) = CType(ReportSettings.DefaultSymbols.Symbols2(i).Clone(), SymbolStructure)
+                            SymbolGroups.Group(i) = CType(Tolerances.GroupTemplates.Symbols2(i).Clone(), SymbolStructure)
                             ' Only elements up to LastSymbolButtonIndex have a button. Higher
                             ' elements are reset in data but get no preview.
                             If i <= ReportSettings.LastSymbolButtonIndex Then AxisRangeCalculator.DrawSymbolImage(3, LineRenderer.GetCurrentSymbol(SymbolGroups), _formatButtons(i).Image)
                         Else
-                            SymbolGroups.Group(i) = CType(ReportSettings.TIFFDefaultSymbols.Symbols2(i).Clone(), SymbolStructure)
+                            SymbolGroups.Group(i) = CType(Tolerances.AltGroupTemplates.Symbols2(i).Clone(), SymbolStructure)
                             If i <= ReportSettings.LastSymbolButtonIndex Then AxisRangeCalculator.DrawSymbolImage(3, LineRenderer.GetCurrentSymbol(SymbolGroups), _formatButtons(i).Image)
                         End If
                     Next i
@@ -112,7 +112,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                             Using mySreamWriter As New StreamWriter(saveFileDialog1.FileName, False)
                                 ' The saved list is always built on TIFFDefaultSymbols, even when
                                 ' UseSingleBase takes its defaults from DefaultSymbols.
-                                TempSymbolGroups = CType(ReportSettings.TIFFDefaultSymbols.Clone(), SymbolList)
+                                TempSymbolGroups = CType(Tolerances.AltGroupTemplates.Clone(), SymbolList)
                                 ' Group entries 0 through Count2 overwrite the template. Every
                                 ' other field keeps the value from the TIFFDefaultSymbols clone,
                                 ' in both single-base and multiple mode.
@@ -124,7 +124,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                         End If
                     End With
 
-                Case btnInitializeAllFillProperties.Name
+                Case Menu_LoadFactory.Name
                     ' This resets whole symbols, not only their fills. Single-base mode takes the
                     ' default shapes and the other mode the default colors.
                     If UseSingleBase Then
@@ -199,7 +199,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
                             ReportSettings.GeneralDataDirectory = FileHelpers.GetParentPath(.FileName)
                             ReportSettings.SaveFileCounter += 1
                             Using mySreamWriter As New StreamWriter(SFD2.FileName, False)
-                                TempFills = CType(ReportSettings.DefaultFills.Clone(), FillStyleList)
+                                TempFills = CType(Tolerances.FillLists.Clone(), FillStyleList)
                                 ' Fill entries 0 through ItemCount come from the current groups.
                                 ' Any others keep the DefaultFills values.
                                 For i = 0 To TempFills.ItemCount

@@ -233,6 +233,27 @@ Partial Public NotInheritable Class SymbolFormatFrm
         UpdateButtonImages()
     End Sub
 
+    ''' <summary>
+    ''' Gets a split button's drop-down ready before it opens: single-base mode offers the 120 fill
+    ''' presets (ButtonTable, applied by LineRenderer.InitializeSymbolProperties), the other mode the
+    ''' 110 symbol presets (LayoutConstants, applied by LineRenderer.ApplyPresetSymbol).
+    ''' </summary>
+    Private Sub AdjustGroup(ByVal s As Object, ByVal e As System.EventArgs)
+        Dim button As SplitButton = CType(s, SplitButton)
+        If UseSingleBase Then
+            ChartHelpers.ConfigureWideSplitButton(button)
+        Else
+            ChartHelpers.ConfigureSplitButton(button)
+        End If
+    End Sub
+
+    ''' <summary>Shows a radius percentage in its spin box (0 to 500), the value kept inside that range.</summary>
+    Private Sub SetupNCSpinner(ByVal spinner As SpinBoxNC, ByVal value As Integer)
+        spinner.Minimum = 0
+        spinner.Maximum = 500
+        spinner.Value = Math.Min(Math.Max(value, 0), 500)
+    End Sub
+
     Private Sub OnRadiusValueChanged(ByVal s As Object, _
                                      ByVal e As System.EventArgs)
         ' Changes that arrive before _handlersWired is set are dropped and leave both radius
@@ -257,19 +278,19 @@ Partial Public NotInheritable Class SymbolFormatFrm
         Dim i As Integer
 
         If UseSingleBase = True Then
-            ' The copy runs to the target set's LastIndex, not to the button count, so
+            ' The copy runs to the target list's Count2, not to the button count, so
             ' SymbolGroups.Group needs at least that many entries. Each entry is cloned rather
             ' than referenced.
-            For i = 0 To ReportSettings.SymbolGroupSet.LastIndex
-                ReportSettings.SymbolGroupSet.Symbols(i) = CType(SymbolGroups.Group(i).Clone(), SymbolStructure)
+            For i = 0 To Tolerances.GroupTemplates.Count2
+                Tolerances.GroupTemplates.Symbols2(i) = CType(SymbolGroups.Group(i).Clone(), SymbolStructure)
             Next i
             ' Applied once, after every entry has been copied.
-            ReportSettings.SymbolGroupSet.ApplySymbols()
+            Tolerances.GroupTemplates.SaveSymbols()
         Else
-            For i = 0 To ReportSettings.FillGroupSet.LastIndex
-                ReportSettings.FillGroupSet.Symbols(i) = CType(SymbolGroups.Group(i).Clone(), SymbolStructure)
+            For i = 0 To Tolerances.AltGroupTemplates.Count2
+                Tolerances.AltGroupTemplates.Symbols2(i) = CType(SymbolGroups.Group(i).Clone(), SymbolStructure)
             Next i
-            ReportSettings.FillGroupSet.ApplyFills()
+            Tolerances.AltGroupTemplates.SaveAltSymbols()
         End If
     End Sub
 

@@ -21,10 +21,10 @@ Partial Public NotInheritable Class SymbolFormatFrm
         ' Any nonzero ShowRadiusPct shows the radius combo and uses the taller height (685 rather
         ' than 620 before DPI scaling).
         If Me.SymbolGroups.ShowRadiusPct <> 0 Then
-            Me.XRadiusCombo.Visible = True
+            Me.Panel_SymbolSize.Visible = True
             Me.Height = Charting.DpiScaler.ScaleHeight(685)
         Else
-            Me.XRadiusCombo.Visible = False
+            Me.Panel_SymbolSize.Visible = False
             Me.Height = Charting.DpiScaler.ScaleHeight(620)
         End If
         '
@@ -69,12 +69,12 @@ Partial Public NotInheritable Class SymbolFormatFrm
         '
         ' Add handlers. Add these only once.
         If Not Me._handlersWired Then
-            AddHandler Me.FillColorButtonStd.Click, AddressOf Me.HandleToolStripClick
-            AddHandler Me.MAColorButtonStd.Click, AddressOf Me.HandleToolStripClick
-            AddHandler Me.BorderColorButtonStd.Click, AddressOf Me.HandleToolStripClick
-            AddHandler Me.RAColorButtonStd.Click, AddressOf Me.HandleToolStripClick
-            AddHandler Me.RA2ColorButtonStd.Click, AddressOf Me.HandleToolStripClick
-            AddHandler Me.SymbolColorButtonStd.Click, AddressOf Me.HandleToolStripClick
+            AddHandler Me.btnInitializeAll.Click, AddressOf Me.HandleToolStripClick
+            AddHandler Me.btnOpenExistingRenlevoScreen.Click, AddressOf Me.HandleToolStripClick
+            AddHandler Me.btnSaveAsNewRenlevoFormatScreen.Click, AddressOf Me.HandleToolStripClick
+            AddHandler Me.Menu_LoadFactory.Click, AddressOf Me.HandleToolStripClick
+            AddHandler Me.btnOpenExistingRenlevoFillFormatScreen.Click, AddressOf Me.HandleToolStripClick
+            AddHandler Me.btnSaveAsNewRenlevoFillFormatScreen.Click, AddressOf Me.HandleToolStripClick
             AddHandler Me.SingleBaseRadio.CheckedChanged, AddressOf Me.HandleFormatSourceChanged
             AddHandler Me.MutipleRadio.CheckedChanged, AddressOf Me.HandleFormatSourceChanged
             AddHandler Me.UseGroupPropsRadio.CheckedChanged, AddressOf Me.HandleFormatSourceChanged

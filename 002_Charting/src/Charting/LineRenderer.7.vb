@@ -92,6 +92,17 @@ Partial Module LineRenderer
 
     End Sub
 
+    ''' <summary>
+    ''' The single-base counterpart of ApplyPresetSymbol: presets 1 to ButtonTable.Row1Count are the
+    ''' fill presets of the wide drop-down (ChartHelpers.ConfigureWideSplitButton); any other
+    ''' number leaves symbol unchanged.
+    ''' </summary>
+    Friend Sub InitializeSymbolProperties(ByVal presetIndex As Integer, ByRef symbol As SymbolStructure)
+        If presetIndex >= 1 And presetIndex <= Tolerances.ButtonTable.Row1Count Then
+            symbol = Tolerances.ButtonTable.Row1(presetIndex).Clone
+        End If
+    End Sub
+
     Friend Function GetSymbolFromLineGroups(ByVal symbolGroups As SymbolGroupsStructure, ByVal lineGroups As LineGroupsStructure) As SymbolStructure
 
         Dim groupIndex As Integer = GetGroupIndex(symbolGroups.Grp, symbolGroups.NumGroups)
