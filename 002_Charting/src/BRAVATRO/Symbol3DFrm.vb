@@ -135,9 +135,9 @@ Public NotInheritable Class Symbol3DFrm
         Select Case str
             Case Btn_Shape0.Name
                 'Update Shape selected index 
-                _symbolSettings.Shape.Value = ReportSettings.ShapeCodes.CodeValues(Btn_Shape0.SelectedIndex + 1)
-                maxSymbolStat.Shape.Value = ReportSettings.ShapeCodes.CodeValues(Btn_Shape0.SelectedIndex + 1)
-                ChartHelpers.RenderShapeButton(Btn_Shape0, maxSymbolStat)
+                _symbolSettings.Shape.Value = Tolerances.SymbolTable2.KeyCodes(Btn_Shape0.SelectedIndex + 1)
+                maxSymbolStat.Shape.Value = Tolerances.SymbolTable2.KeyCodes(Btn_Shape0.SelectedIndex + 1)
+                AxisRangeCalculator.DrawSymbolImage(1, maxSymbolStat, Btn_Shape0.Image)
 
                 _symbolSettings.Shape = CType(maxSymbolStat.Shape.Clone, ShapeStructure)
                 Call Set_BorderControlsEnabled(maxSymbolStat)
