@@ -193,6 +193,27 @@ Partial Module LegendLayout
     End If
   End Sub
 
+  ''' <summary>
+  ''' Draws the pie legend's sections in the order Legend.EntryOrder lists them: 0 the slices
+  ''' (BuildLegend, slices 1 to PD.N), 2 the extra lines and 3 the extra symbols, as in the
+  ''' scatter legend; a pie has no fitted lines, so 1 draws nothing.
+  ''' </summary>
+  Public Sub DrawPieLegendEntries(ByVal XOrigin As Integer, ByRef PieChart As PieChartType, ByRef gr As Graphics)
+    Dim i As Integer
+
+    PieChart.Legend.EntryId = 0
+    For i = 0 To PieChart.Legend.NumEntryOrder
+      Select Case PieChart.Legend.EntryOrder(i)
+        Case 0
+          BuildLegend(XOrigin, PieChart.PD.N, PieChart, PieChart.Legend, gr)
+        Case 2
+          DrawVerticalLabels(XOrigin, PieChart.NumLines, PieChart.Legend, PieChart.ExtraLines, PieChart.Line, gr)
+        Case 3
+          DrawExtraSymbolEntries(XOrigin, PieChart.Legend, PieChart.ExtraSymbols, gr)
+      End Select
+    Next i
+  End Sub
+
   Public Sub DrawRoseLegend(ByVal RoseChart As RosePlotType, ByRef gr As Graphics)
     Const XOrigin As Integer = 3
     Dim LegendLeft As Integer = RoseChart.Legend.Left
