@@ -1,27 +1,17 @@
 Namespace Charting
 Partial Module RichTextHelper
 
-    ''' <summary>How a dialog is laid out when it is first shown (the callers pass one of these).</summary>
-    Public Enum AnchorMode
-        [Default] = 0
-        Standard = 1
-        SizeAndPosition = 2
-    End Enum
-
     ''' <summary>
-    ''' Scales the dialog and its controls from their designed size to this screen, as
-    ''' DpiScaler.ScaleForm does; the callers then scale their splitter distances themselves.
+    ''' The other names the dialogs call DisableBorderStyles by (ValuesFrm with Standard,
+    ''' SymbolFormatFrm with SizeAndPosition): the rich text boxes lose their borders and, with
+    ''' Standard, are anchored to their panels.
     ''' </summary>
-    Public Sub ApplyAnchors(ByVal frm As System.Windows.Forms.Form, ByVal mode As AnchorMode)
-        DpiScaler.ScaleForm(frm, mode <> AnchorMode.Default)
+    Public Sub ApplyAnchors(ByVal form As System.Windows.Forms.Control, ByVal mode As AnchorMode)
+        DisableBorderStyles(form, mode)
     End Sub
 
-    Public Sub LoadFormSizeAndPos(ByVal frm As System.Windows.Forms.Form, ByVal mode As AnchorMode)
-        ApplyAnchors(frm, mode)
-    End Sub
-
-    Public Sub DisableBorderStyles(ByVal frm As System.Windows.Forms.Form, ByVal mode As AnchorMode)
-        ApplyAnchors(frm, mode)
+    Public Sub LoadFormSizeAndPos(ByVal form As System.Windows.Forms.Control, ByVal mode As AnchorMode)
+        DisableBorderStyles(form, mode)
     End Sub
 
 End Module
