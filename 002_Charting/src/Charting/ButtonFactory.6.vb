@@ -284,7 +284,7 @@ Partial Module ButtonFactory
         ' spacing field), top, indent, height, level and size hint.
 
         Function BuildList(buttonType As _ButtonType, text As String, secondText As String, firstValue As Integer, secondValue As Integer, Optional width As Integer = 0, Optional top As Integer = 0, Optional indent As Integer = 0, Optional tag As String = "", Optional height As Integer = 0, Optional level As Integer = 0, Optional sizeHint As Integer = 0) As String
-            Return BuildControlCommand(buttonType, text, secondText, firstValue, secondValue, tag, width, top, indent, height, level, sizeHint)
+            Return BuildControlCommand(buttonType, text, secondText, firstValue, secondValue, tag, width, top, indent, If(height = 0, ListHeight, height), level, sizeHint)
         End Function
 
         Function BuildCombo(buttonType As _ButtonType, text As String, secondText As String, firstValue As Integer, secondValue As Integer, Optional width As Integer = 0, Optional top As Integer = 0, Optional indent As Integer = 0, Optional tag As String = "", Optional height As Integer = 0, Optional level As Integer = 0, Optional sizeHint As Integer = 0) As String

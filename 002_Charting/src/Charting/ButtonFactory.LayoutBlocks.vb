@@ -260,6 +260,7 @@ Partial Module ButtonFactory
         Sub SetListLayout(left As Integer, width As Integer, fieldWidth As Integer)
             Adjustment = left
             DefaultSpacing = width
+            ListHeight = 0
         End Sub
         Sub SetGroupSize(left As Integer, width As Integer, fieldWidth As Integer)
             Adjustment = left

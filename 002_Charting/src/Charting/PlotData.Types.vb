@@ -182,6 +182,12 @@ Partial Module PlotData
         Public ShowNoInt As Integer
         Public ShowRadiusPct As Integer
 
+        ''' <summary>1 when the panel shows the record (its row is in the tab layout), else 0: a record hidden by its entry's current item (fieldRow -1) is not asked.</summary>
+        Public ReadOnly Property IsAsked As Integer
+            Get
+                Return If(fieldRow <> -1, 1, 0)
+            End Get
+        End Property
         Public Property Alpha As Integer
             Get
                 Return ShowAlpha
