@@ -16,6 +16,8 @@ Partial Module ButtonFactory
         Private SavedLeft As Integer
         Private OriginTop As Integer
         Private OriginLeft As Integer
+        ''' <summary>The height the lists that follow take when their own height is 0 (SetListHeight sets it, SetListLayout clears it).</summary>
+        Private ListHeight As Integer
 
         ''' <summary>The left of the current level (as Push set it), 0 before any Push.</summary>
         Private Function LevelLeft() As Integer

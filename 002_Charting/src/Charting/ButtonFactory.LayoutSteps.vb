@@ -6,9 +6,6 @@ Partial Module ButtonFactory
     ''' spacer gap, and an option (a combo of choices) control.
     ''' </summary>
     Partial Public Structure LayoutState
-        ''' <summary>The height the lists that follow take when their own height is 0 (SetListLayout clears it).</summary>
-        Private ListHeight As Integer
-
         ''' <summary>The rows that follow hold count controls side by side: each takes that share of the level's width.</summary>
         Sub SetColumnCount(count As Integer)
             If count > 0 Then DefaultSpacing = LevelSpacing() \ count
