@@ -23,6 +23,20 @@ Partial Public NotInheritable Class PanelFrm
         Records(K).Datatype = ButtonType
         FrameNavigator.ParseVersionSuffix(Records(K), LineType)
 
+        ' An input row has its caption in Label1 at the row's left and its control to the right of it.
+        Select Case Kind
+            Case Enums._ButtonType.Label_6, Enums._ButtonType.LabelTitle_27, Enums._ButtonType.CheckBox_2, Enums._ButtonType.CheckBoxButton_29,
+                 Enums._ButtonType.CheckBoxPicButton_14, Enums._ButtonType.CheckBoxPicButton_21, Enums._ButtonType.CheckBoxPicBoxButton_38,
+                 Enums._ButtonType.RadioButton_25, Enums._ButtonType.HeadingPanel_36, Enums._ButtonType.Line_51, Enums._ButtonType.ButtonTickRef_17,
+                 Enums._ButtonType.OldButtonSaveStyle_22, Enums._ButtonType.OldShape_37, Enums._ButtonType.VertSpacer_28, Enums._ButtonType.SubHeadingPanel_26
+            Case Else
+                If Not Kind.ToString.StartsWith("Button") Then
+                    Label1(K) = New RENLEVO1.LabelNC With {.Left = Left, .Text = LineType.OptionLabel, .AutoSize = True}
+                    LayoutPanel1(P).Controls.Add(Label1(K))
+                    If Label1(K).Text <> "" Then Left = Label1(K).Left + Label1(K).PreferredWidth + DpiScaler.ScaleByDpi(6)
+                End If
+        End Select
+
         Select Case Kind
             Case Enums._ButtonType.Label_6, Enums._ButtonType.LabelTitle_27
                 InitializeLabel(P, K, Records(K).Notes, YLoc, Left, 0, 0)
@@ -143,6 +157,26 @@ Partial Public NotInheritable Class PanelFrm
         Buttons(K) = New RENLEVO1.ButtonNC With {.Left = Left, .Text = Caption, .AutoSize = True}
         If Click IsNot Nothing Then AddHandler Buttons(K).Click, Click
         LayoutPanel1(P).Controls.Add(Buttons(K))
+    End Sub
+
+    ''' <summary>Variables for text box Row of procedure 260 from the data file fileSpec, through the variable selector; the choice goes into the row's record.</summary>
+    Private Sub VariableButtonClick(ByVal Row As Integer, ByVal fileSpec As String)
+        VarSelFrm.Start(Textbox1(Row).Text, False, False, Label1(Row).Text, fileSpec, Me)
+        ButtonFactory.SetTextBoxValue(Textbox1(Row), Row, Records, ProcIdNum, True, "")
+    End Sub
+
+    ''' <summary>A variable for combo box Row of procedure 260 from the data file fileSpec (a typed name is accepted); the choice goes into the row's record.</summary>
+    Private Sub VariableComboButtonClick(ByVal Row As Integer, ByVal fileSpec As String)
+        VarSelFrm.Start(Combobox1(Row).Text, True, False, Label1(Row).Text, fileSpec, Me)
+        Records(Row).Values(0) = Trim(Combobox1(Row).Text)
+    End Sub
+
+    ''' <summary>
+    ''' The refresh of the Kaplan-Meier panels (procedures 339 and 349 to 351) after an input is
+    ''' validated. Their layouts are not in the files (LayoutsNotInFiles.vb: ScaleRecordParser), so
+    ''' the panel has no controls of theirs to refresh: this does nothing.
+    ''' </summary>
+    Private Sub AlgControlSub_KaplanMeier()
     End Sub
 
     ''' <summary>Shows the tool box of the layout controls as part of the tab page: visible, in front of the tab's background.</summary>
