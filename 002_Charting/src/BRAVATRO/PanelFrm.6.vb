@@ -257,11 +257,11 @@ Partial Public NotInheritable Class PanelFrm
 
         Select Case name
             Case Menu_Help_GuideMe_Start.Name
-                GuideMe(StringTable2.GetText(392499))
+                guidemeSwitches(StringTable2.GetText(392499))
             Case Menu_Help_GuideMe_Forward.Name
-                GuideMe(StringTable2.GetText(369049))
+                guidemeSwitches(StringTable2.GetText(369049))
             Case Menu_Help_GuideMe_Backward.Name
-                GuideMe(StringTable2.GetText(401825))
+                guidemeSwitches(StringTable2.GetText(401825))
             Case Menu_Help_LoadExample.Name
                 ' Reuses the File menu handler, so both paths load examples the same way.
                 Menu_File_LoadExample.PerformClick()
