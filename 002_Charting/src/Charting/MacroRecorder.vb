@@ -4,7 +4,7 @@ Namespace Charting
 ''' Records the numbered commands the user runs in the data window while recording is on, and
 ''' reads a recorded command list back from a file.
 ''' </summary>
-Module MacroRecorder
+Partial Module MacroRecorder
 
     ''' <summary>True while commands are being recorded.</summary>
     Public IsRecording As Boolean
