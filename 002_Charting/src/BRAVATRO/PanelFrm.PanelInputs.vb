@@ -12,7 +12,8 @@ Partial Public NotInheritable Class PanelFrm
     ''' its ButtonType: the text box, combo box, check box, list, picture, date, grid or heading
     ''' of the row and the buttons beside it, each joined to the handler the panel has for it.
     ''' XLoc is the row's left and YLoc its top (unscaled); PositionRowControls then sets the
-    ''' tops. The record's Datatype is its ButtonType, which the button handlers dispatch on.
+    ''' tops. The record's ButtonType, Datatype, SubType and Category are its ButtonType: the tab
+    ''' layout, the button and text-box handlers and the value check read it under those names.
     ''' Command2, HandShift, LocationPercent and ExploreProcPointer are not read here.
     ''' </summary>
     Private Sub PanelInitialize(ByVal P As Integer, ByVal ButtonType As Integer, ByVal K As Integer, ByVal Command2 As Integer, ByVal XLoc As Integer,
@@ -20,7 +21,9 @@ Partial Public NotInheritable Class PanelFrm
         Dim LineType As Charting.PlotData.LabelInfo
         Dim Kind As Enums._ButtonType = CType(ButtonType, Enums._ButtonType)
         Dim Left As Integer = DpiScaler.ScaleByDpi(XLoc)
-        Records(K).Datatype = ButtonType
+        With Records(K)
+            .ButtonType = ButtonType : .Datatype = ButtonType : .SubType = ButtonType : .Category = ButtonType
+        End With
         FrameNavigator.ParseVersionSuffix(Records(K), LineType)
 
         ' An input row has its caption in Label1 at the row's left and its control to the right of it.
