@@ -73,20 +73,20 @@ Partial Public NotInheritable Class PanelFrm
                         ' The calling panel was already handled above.
                         If k <> ProcIdNum Then
                             ' These procedure numbers are dedicated forms, not entries of
-                            ' ReportSettings.Panels.
+                            ' ReportSettings.Panels: the windows FrameNavigator.ShowProcedure opens.
                             Select Case k
                                 Case 72
-                                    My.Forms.ECMMFValenceConc.Enabled = Enable
+                                    AppContext.ChartFormFactory.ProbCalcFrm.Enabled = Enable
                                 Case 137
-                                    My.Forms.MLRMissingValuePlot.Enabled = Enable
+                                    AppContext.ChartFormFactory.SigmaFrm.Enabled = Enable
                                 Case 138
-                                    My.Forms.MLRStepwise.Enabled = Enable
+                                    AppContext.ChartFormFactory.ChiSquareFrm.Enabled = Enable
                                 Case 144
-                                    My.Forms.Exact2x2.Enabled = Enable
+                                    AppContext.ChartFormFactory.OddsRatioFrm.Enabled = Enable
                                 Case 139
-                                    My.Forms.Multiproportions.Enabled = Enable
+                                    AppContext.ChartFormFactory.SurviveFrm.Enabled = Enable
                                 Case 200
-                                    My.Forms.LoadAsset.Enabled = Enable
+                                    AppContext.ChartFormFactory.MacroFrm.Enabled = Enable
                                 Case Else
                                     SetControlsEnabled(ReportSettings.Panels(k), Enable, False)
                             End Select
