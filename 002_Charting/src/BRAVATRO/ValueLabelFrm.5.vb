@@ -11,16 +11,16 @@ Partial Public NotInheritable Class ValueLabelFrm
 		LName = Trim(LName)
 		If FileHelpers.Is_Numeric_Unit(LName) Then
 			FileHelpers.Get_Min_Max(LName, Min_, Max_)
-			LabelNameLbl.Text = StringTable2.GetText(275789) & FormatHelpers.JustFile(Max_, False) & StringTable2.GetText(318739)
-			LabelNameText.Text = LabelHelpers.Numeric_Unit_Desc(LName, False)
+			ListLabel.Text = StringTable2.GetText(275789) & FormatHelpers.JustFile(Max_, False) & StringTable2.GetText(318739)
+			FilePreviewTextBox.Text = LabelHelpers.Numeric_Unit_Desc(LName, False)
 		Else
 			If LName = "" Then
-				LabelNameLbl.Text = StringTable2.GetText(317775)
-				LabelNameText.Text = ""
+				ListLabel.Text = StringTable2.GetText(317775)
+				FilePreviewTextBox.Text = ""
 			Else
 				FileHelpers.Get_Min_Max(LName, Min_, Max_)
-				LabelNameLbl.Text = StringTable2.GetText(275789) & FormatHelpers.JustFile(Max_, False) & StringTable2.GetText(318739)
-				LabelNameText.Text = StringTable2.GetText(321820)
+				ListLabel.Text = StringTable2.GetText(275789) & FormatHelpers.JustFile(Max_, False) & StringTable2.GetText(318739)
+				FilePreviewTextBox.Text = StringTable2.GetText(321820)
 			End If
 		End If
 	End Sub
@@ -63,9 +63,9 @@ Partial Public NotInheritable Class ValueLabelFrm
 								CurrentRow = 1
 								Dim LName As String = File_Info.LabelLists(I).Name & StringTable2.GetText(322027) & FormatHelpers.JustFile(InfoString.Name(6), True)
 								' Each clash bumps a counter, starting at 2, until
-								' Is_Free_Label_Name accepts the name. The counter goes between
+								' LabelNameExists finds no list of that name. The counter goes between
 								' the saved name and the file suffix.
-								Do Until LabelHelpers.Is_Free_Label_Name(LName, 0)
+								Do While LabelHelpers.LabelNameExists(0, LName)
 									CurrentRow = CurrentRow + 1
 									LName = File_Info.LabelLists(I).Name & StringTable2.GetText(77092) & CurrentRow & StringTable2.GetText(322027) & FormatHelpers.JustFile(InfoString.Name(6), True)
 								Loop
