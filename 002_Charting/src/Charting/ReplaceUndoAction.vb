@@ -16,6 +16,49 @@ Friend NotInheritable Class ReplaceUndoAction
     Dim mvarFilterModified As Boolean
     Friend FiltersChanged, RowsChanged As Boolean
 
+    ''' <summary>
+    ''' Rename of variable itemIndex (1-based column) from oldValue to newValue. FiltersChanged says
+    ''' whether a filter condition refers to the old name; RowsChanged whether a transformation reads
+    ''' the column. mvarRanges(1..mvarCol) are the header cells (sheet row 7) of the non-formula
+    ''' transformations that Redo rewrites, kept for the snapshot.
+    ''' </summary>
+    Friend Sub New(ByVal itemIndex As Integer, ByVal oldValue As String, ByVal newValue As String)
+        Dim text As String
+        mvarColText = CStr(itemIndex)
+        mvarOldVarName = oldValue
+        mvarNewVarName = newValue
+        mvarCol = 0
+        ReDim mvarRanges(0)
+        With AppContext.ChartFormFactory.ActiveForm()
+            For i As Integer = 1 To .Context.Filter.NumConditions
+                ' The texts are copied, so the check leaves the conditions as they are.
+                If .Context.Filter.Conditions(i).ConditionType = ImportSettings.ConditionKind.None2 Then
+                    text = .Context.Filter.Conditions(i).AdvancedString
+                    If ConditionChecker.ReplaceWholeWordReference(oldValue, newValue, text) Then FiltersChanged = True
+                Else
+                    If UCase(.Context.Filter.Conditions(i).VarName) = UCase(oldValue) Then FiltersChanged = True
+                    text = .Context.Filter.Conditions(i).RangeValue1
+                    If ConditionChecker.ReplaceWholeWordReference(oldValue, newValue, text) Then FiltersChanged = True
+                    text = .Context.Filter.Conditions(i).RangeValue2
+                    If ConditionChecker.ReplaceWholeWordReference(oldValue, newValue, text) Then FiltersChanged = True
+                End If
+            Next i
+            For row As Integer = 1 To .TransformTable.NumColumns
+                For col As Integer = 1 To .TransformTable.Items(row).Width
+                    If .TransformTable.Items(row).WidthList(col) = itemIndex Then
+                        RowsChanged = True
+                        If .TransformTable.Items(row).Format <> ImportSettings.ValueFormat.Formula Then
+                            mvarCol = mvarCol + 1
+                            ReDim Preserve mvarRanges(mvarCol)
+                            mvarRanges(mvarCol) = New FarPoint.Win.Spread.Model.CellRange(6, .TransformTable.Items(row).VarCount - 1, 1, 1)
+                        End If
+                        Exit For
+                    End If
+                Next col
+            Next row
+        End With
+    End Sub
+
     Protected Overrides Function SaveUndoState() As Boolean
         ' Once any column block has been exported, later calls skip both exports and keep the
         ' first snapshot.

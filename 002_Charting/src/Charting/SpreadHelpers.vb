@@ -109,6 +109,16 @@ Namespace Charting
         End Sub
 
         ''' <summary>
+        ''' Selection number index of the sheet, with a whole-row or whole-column selection (-1 in
+        ''' Row or Column) turned into explicit bounds by NormalizeCellRange.
+        ''' </summary>
+        Public Function TransformWholeRowColumnRange(ByVal sheet As FarPoint.Win.Spread.SheetView, ByVal index As Integer) As FarPoint.Win.Spread.Model.CellRange
+            Dim range As FarPoint.Win.Spread.Model.CellRange = sheet.GetSelection(index)
+            NormalizeCellRange(sheet, range)
+            Return range
+        End Function
+
+        ''' <summary>
         ''' Splits each range into runs of unlocked columns and replaces ranges with those runs, and
         ''' lastIndex becomes the new last index. Nothing changes unless excludeLocked is True and
         ''' the active form has locked columns. If every scanned column is locked, lastIndex ends at
