@@ -277,11 +277,11 @@ Partial Public NotInheritable Class GridForm
         End With
     End Sub
 
-    Private Sub ApplyTextEdit(ByVal sender As Object, ByVal e As System.EventArgs) Handles Context_FormulaCombo.Leave
+    Private Sub ApplyTextEdit(ByVal sender As Object, ByVal e As System.EventArgs) Handles FormulaTextBox.Leave
 
         ' Called when the formula combobox is changed.
 
-        If Not CStr(_previousEditText) = Context_FormulaCombo.Text Then
+        If Not CStr(_previousEditText) = FormulaTextBox.Text Then
             Dim Sh As SheetView
             Dim InSpread As FpSpread
             If ActivePane = ImportSettings.EditTarget.Grid Then
@@ -295,12 +295,12 @@ Partial Public NotInheritable Class GridForm
             If ActivePane = ImportSettings.EditTarget.Grid Then
                 ' Grid text is converted to the column's kind, with the column number 1-based.
                 ' Variable-info edits keep the raw text.
-                cBefore = SpreadHelpers.ConvertValueByKind(Context_FormulaCombo.Text, ExportHelpers.GetVarType(Sh.ActiveColumnIndex + 1))
+                cBefore = SpreadHelpers.ConvertValueByKind(FormulaTextBox.Text, ExportHelpers.GetVarType(Sh.ActiveColumnIndex + 1))
             Else
-                cBefore = Context_FormulaCombo.Text
+                cBefore = FormulaTextBox.Text
             End If
 
-            Dim Ac As New CellEditUndoAction2(InSpread.ActiveSheet, Sh.ActiveRowIndex, Sh.ActiveColumnIndex, cBefore, _previousEditText, ("Formula " & FormatHelpers.EllipsisEval(Context_FormulaCombo.Text, True)))
+            Dim Ac As New CellEditUndoAction2(InSpread.ActiveSheet, Sh.ActiveRowIndex, Sh.ActiveColumnIndex, cBefore, _previousEditText, ("Formula " & FormatHelpers.EllipsisEval(FormulaTextBox.Text, True)))
 
             ' The undo manager applies the edit. Variable-info edits then run the same follow-up
             ' handlers as a direct cell change.
@@ -371,8 +371,8 @@ Partial Public NotInheritable Class GridForm
                     Context_Formula_Separator.Visible = True
                     Context_Formula_Redo.Visible = True
                 End If
-                Context_Formula_Undo.Enabled = Context_FormulaCombo.CanUndo
-                Context_Formula_Redo.Enabled = Context_FormulaCombo.CanRedo
+                Context_Formula_Undo.Enabled = FormulaTextBox.CanUndo
+                Context_Formula_Redo.Enabled = FormulaTextBox.CanRedo
             Case ImportSettings.EditMode.DisableEvent, ImportSettings.EditMode.IgnoreEvent
                 Context_Formula_ShowPanel.Visible = False
                 Context_Formula_HidePanel.Visible = False

@@ -500,14 +500,14 @@ Partial Module ExportHelpers
                                     Not AppContext.ChartFormFactory.ActiveForm.IsRunningScript And Not AppContext.ChartFormFactory.ActiveForm.IsLoadingFile, _
                                     True) Then
                                 ' See if this is a user defined variable
-                                If AppContext.ChartFormFactory.ActiveForm.CellTable.IsUserDefined Then
+                                If AppContext.ChartFormFactory.ActiveForm.TransformTable.IsUserDefined Then
                                     ' Don't allow empty names
                                     If Trim(value) <> "" Then
                                         ' Only notify at certain times
                                         If Not AppContext.ChartFormFactory.ActiveForm.IsLoadingFile Then
                                             ' turn on a flag to let Post SetValue complete execution and see if any variables in the grid are still in error
                                             ' if no more variables are in error then a message should be displayed to the user
-                                            AppContext.ChartFormFactory.ActiveForm.CellTable.ErrorCheckPending = True
+                                            AppContext.ChartFormFactory.ActiveForm.TransformTable.ErrorCheckPending = True
                                         End If
                                     End If
                                 Else
@@ -520,11 +520,11 @@ Partial Module ExportHelpers
                             End If
                             ' Inside a script the recalculation is deferred by setting a flag.
                             If AppContext.ChartFormFactory.ActiveForm.IsRunningScript Then
-                                AppContext.ChartFormFactory.ActiveForm.CellTable.RecalcPending = True
+                                AppContext.ChartFormFactory.ActiveForm.TransformTable.RecalcPending = True
                             End If
                             ' This is set after every edit made outside loading, whether or not
                             ' the formula check passed.
-                            AppContext.ChartFormFactory.ActiveForm.CellTable.IsModified = True
+                            AppContext.ChartFormFactory.ActiveForm.TransformTable.IsModified = True
                         End If
                     End If
                 Case ImportSettings.VariableField.ColumnSpan ' General Settings

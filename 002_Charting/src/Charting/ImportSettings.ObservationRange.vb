@@ -14,7 +14,7 @@ Partial Module ImportSettings
         ''' when the data sheet is already active.
         ''' </summary>
         Friend Sub ApplyRange()
-            If Charting.AppContext.ActiveForm.ActiveForm().DataSheet.IsActive Or Charting.AppContext.ActiveForm.ActiveForm().CellTable.IsActive Then
+            If Charting.AppContext.ActiveForm.ActiveForm().DataSheet.IsActive Or Charting.AppContext.ActiveForm.ActiveForm().TransformTable.IsActive Then
                 ' The last row must be below Integer.MaxValue and the last column at least 1. A
                 ' range failing either test is skipped with no message.
                 If Me.LastRow < Integer.MaxValue And Me.LastColumn > 0 Then

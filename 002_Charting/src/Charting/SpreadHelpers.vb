@@ -129,7 +129,7 @@ Namespace Charting
             Dim result() As FarPoint.Win.Spread.Model.CellRange
             Dim width, resultCount As Integer
             If excludeLocked = True Then
-                If AppContext.ChartFormFactory.ActiveForm().CellTable.LockedColumnCount > 0 Then
+                If AppContext.ChartFormFactory.ActiveForm().TransformTable.LockedColumnCount > 0 Then
                     For rangeIndex As Integer = 0 To lastIndex
                         ' A ColumnCount of -1 is scanned from column 0 up to
                         ' ReportSettings.SortColumnIndex - 1.

@@ -360,8 +360,8 @@ Friend NotInheritable Class MultiRangeTransformUndoAction
         iCol = 0
         AppContext.ChartFormFactory.ActiveForm().AutoTransformColumns(iCol)
 
-        ' Unlike Undo, this step commits the rows only when the AutoCommit setting is on.
-        If AppContext.ChartFormFactory.ActiveForm().Settings.AutoCommit Then
+        ' Unlike Undo, this step commits the rows only when automatic recalculation (CalcAtOpening) is on.
+        If AppContext.ChartFormFactory.ActiveForm().TransformTable.CalcAtOpening Then
             For i = 1 To _rangeCount
                 Dim o_Rng As CellRange = _ranges(i)
                 If ConditionChecker.TryCommitRow(o_Rng.Row + 1, o_Rng.Row + o_Rng.RowCount, o_Rng.Column + 1, o_Rng.Column + o_Rng.ColumnCount, True, True) Then
