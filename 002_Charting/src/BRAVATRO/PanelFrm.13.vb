@@ -285,8 +285,8 @@ Partial Public Class PanelFrm
         ' follow must run after it. ConfigureSheet also resets Grid's sizes and ColPercentWidth.
         Spreadsheet(lc_r).Sheets(0).Reset()
 
-        Charting.SpreadHelpers.InitSpread(Spreadsheet(lc_r))
-        Spreadsheet(lc_r).Skin = Charting.AppContext.ChartFormFactory.GetInstance().TemplateSpread().Skin
+        Charting.ExportHelpers.ApplySpreadDefaults(Spreadsheet(lc_r), False)
+        Spreadsheet(lc_r).Skin = Charting.AppContext.ChartFormFactory.GetMainForm().FpSpread1.Skin
         ConfigureSheet(lc_r, Spreadsheet(lc_r).Sheets(0))
         Spreadsheet(lc_r).FocusRenderer = Charting.ValueModule.DefaultFocusRenderer
         ModeFlagA = res
