@@ -210,26 +210,25 @@ namespace Extreme
             return value;
         }
             /// <summary>
-        /// DLAMCH: machine parameters of double: 'E' relative machine precision (eps), 'S' safe
-        /// minimum, 'B' base, 'P' eps * base, 'N' mantissa digits, 'R' rounding (1), 'M' minimum
-        /// exponent, 'U' underflow threshold, 'L' maximum exponent, 'O' overflow threshold.
+        /// DLAMCH: machine parameters of double, the same table as BO&lt;double&gt;'s: 'E' eps,
+        /// 'S' safe minimum, 'B' base, 'P' eps * base, 'N' mantissa digits, 'R' rounding, 'M'
+        /// minimum exponent, 'U' underflow threshold, 'L' maximum exponent, 'O' overflow threshold.
         /// </summary>
         private static double DLAMCH(char cmach)
         {
-            const double eps = 1.1102230246251565e-16;
             switch (char.ToUpperInvariant(cmach))
             {
-                case 'E': return eps;
-                case 'S': return 2.2250738585072014e-308;
                 case 'B': return 2.0;
-                case 'P': return eps * 2.0;
+                case 'E': return 2.220446049250313E-16;
+                case 'P': return 4.440892098500626E-16;
                 case 'N': return 53.0;
                 case 'R': return 1.0;
                 case 'M': return -1021.0;
-                case 'U': return 2.2250738585072014e-308;
+                case 'U': return 2.225073858507201E-308;
                 case 'L': return 1024.0;
                 case 'O': return double.MaxValue;
-                default: return 0.0;
+                case 'S': return 5.562684646268003E-309;
+                default: return double.NaN;
             }
         }
 
@@ -263,6 +262,191 @@ namespace Extreme
                 for (int i = 0; i < m; i++)
                     if (a[i, j - 1] != 0.0) return j;
             return 0;
+        }
+            /// <summary>
+        /// DLABAD: would take the square roots of small and large on machines with a very wide
+        /// exponent range; for double it leaves both unchanged, as BO's does.
+        /// </summary>
+        private static void Ignore(ref double small, ref double large)
+        {
+        }
+
+        /// <summary>
+        /// DRSCL: multiplies the first n entries of x by 1/a without overflow or underflow in
+        /// forming the reciprocal.
+        /// </summary>
+        public static void O(int n, double a, ArraySlice<double> x)
+        {
+            if (n <= 0) return;
+            double smlnum = DLAMCH('S');
+            double bignum = 1.0 / smlnum;
+            Ignore(ref smlnum, ref bignum);
+            double cden = a;
+            double cnum = 1.0;
+            bool done;
+            do
+            {
+                double cden1 = cden * smlnum;
+                double cnum1 = cnum / bignum;
+                double mul;
+                if (Math.Abs(cden1) > Math.Abs(cnum) && cnum != 0.0)
+                {
+                    mul = smlnum;
+                    done = false;
+                    cden = cden1;
+                }
+                else if (Math.Abs(cnum1) > Math.Abs(cden))
+                {
+                    mul = bignum;
+                    done = false;
+                    cnum = cnum1;
+                }
+                else
+                {
+                    mul = cnum / cden;
+                    done = true;
+                }
+                Mathematics.CoreImplementations.LinearAlgebra.MultiplyInPlace(n, mul, x);
+            } while (!done);
+        }
+
+        /// <summary>
+        /// DLACN2: estimates the 1-norm of a square matrix by reverse communication. The caller
+        /// starts with kase = 0 and, while kase is returned non-zero, overwrites x with A * x
+        /// (kase 1) or A' * x (kase 2) and calls again; est then holds the estimate and v the
+        /// vector with est = norm(A * v) / norm(v). isgn holds the sign pattern and isave the
+        /// state between calls (one-based indices, as ZLACN2).
+        /// </summary>
+        public static void O(int n, Array1D<double> v, Array1D<double> x, Array1D<int> isgn, ref double est, ref int kase, Array1D<int> isave)
+        {
+            const int itmax = 5;
+            if (kase == 0)
+            {
+                for (int i = 0; i < n; i++)
+                    x[i] = 1.0 / n;
+                kase = 1;
+                isave[0] = 1;
+                return;
+            }
+            bool unitVector = false;
+            switch (isave[0])
+            {
+                case 1:
+                    if (n == 1)
+                    {
+                        v[0] = x[0];
+                        est = Math.Abs(v[0]);
+                        kase = 0;
+                        return;
+                    }
+                    est = AbsoluteSum(n, x);
+                    for (int i = 0; i < n; i++)
+                    {
+                        x[i] = x[i] >= 0.0 ? 1.0 : -1.0;
+                        isgn[i] = (int)x[i];
+                    }
+                    kase = 2;
+                    isave[0] = 2;
+                    return;
+                case 2:
+                    isave[1] = IndexOfMaxAbs(n, x);
+                    isave[2] = 2;
+                    unitVector = true;
+                    break;
+                case 3:
+                    {
+                        for (int i = 0; i < n; i++)
+                            v[i] = x[i];
+                        double estold = est;
+                        est = AbsoluteSum(n, v);
+                        bool repeated = true;
+                        for (int i = 0; i < n; i++)
+                            if ((x[i] >= 0.0 ? 1 : -1) != isgn[i])
+                            {
+                                repeated = false;
+                                break;
+                            }
+                        if (repeated || est <= estold)
+                            break;
+                        for (int i = 0; i < n; i++)
+                        {
+                            x[i] = x[i] >= 0.0 ? 1.0 : -1.0;
+                            isgn[i] = (int)x[i];
+                        }
+                        kase = 2;
+                        isave[0] = 4;
+                        return;
+                    }
+                case 4:
+                    {
+                        int jlast = isave[1];
+                        isave[1] = IndexOfMaxAbs(n, x);
+                        if (x[jlast - 1] != Math.Abs(x[isave[1] - 1]) && isave[2] < itmax)
+                        {
+                            isave[2]++;
+                            unitVector = true;
+                        }
+                        break;
+                    }
+                case 5:
+                    {
+                        double temp = 2.0 * (AbsoluteSum(n, x) / (3.0 * n));
+                        if (temp > est)
+                        {
+                            for (int i = 0; i < n; i++)
+                                v[i] = x[i];
+                            est = temp;
+                        }
+                        kase = 0;
+                        return;
+                    }
+            }
+            if (unitVector)
+            {
+                for (int i = 0; i < n; i++)
+                    x[i] = 0.0;
+                x[isave[1] - 1] = 1.0;
+                kase = 1;
+                isave[0] = 3;
+                return;
+            }
+            // Iteration complete: the final stage uses the alternating-sign vector.
+            double altsgn = 1.0;
+            for (int i = 0; i < n; i++)
+            {
+                x[i] = altsgn * (1.0 + (double)i / (n - 1));
+                altsgn = -altsgn;
+            }
+            kase = 1;
+            isave[0] = 5;
+        }
+
+        /// <summary>
+        /// IDAMAX: the one-based index of the entry of x with the largest absolute value.
+        /// </summary>
+        private static int IndexOfMaxAbs(int n, Array1D<double> x)
+        {
+            if (n < 1) return 0;
+            int index = 1;
+            double max = Math.Abs(x[0]);
+            for (int i = 1; i < n; i++)
+                if (Math.Abs(x[i]) > max)
+                {
+                    index = i + 1;
+                    max = Math.Abs(x[i]);
+                }
+            return index;
+        }
+
+        /// <summary>
+        /// DASUM: the sum of the absolute values of the first n entries of x.
+        /// </summary>
+        private static double AbsoluteSum(int n, Array1D<double> x)
+        {
+            double sum = 0.0;
+            for (int i = 0; i < n; i++)
+                sum += Math.Abs(x[i]);
+            return sum;
         }
     }
 }
