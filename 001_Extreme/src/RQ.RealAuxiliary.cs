@@ -448,5 +448,164 @@ namespace Extreme
                 sum += Math.Abs(x[i]);
             return sum;
         }
+            /// <summary>
+        /// DLARTG: generates the plane rotation [cs sn; -sn cs] * [f; g] = [r; 0], with cs &gt;= 0
+        /// and r carrying the sign of f; scaled so that no intermediate square overflows.
+        /// </summary>
+        public static void V(double f, double g, out double cs, out double sn, out double r)
+        {
+            const double safmin = 2.2250738585072014E-308;
+            const double safmax = 1.0 / safmin;
+            double rtmin = Math.Sqrt(safmin);
+            double rtmax = Math.Sqrt(safmax / 2);
+            if (g == 0.0)
+            {
+                cs = 1.0;
+                sn = 0.0;
+                r = f;
+                return;
+            }
+            if (f == 0.0)
+            {
+                cs = 0.0;
+                sn = Math.Sign(g) < 0 ? -1.0 : 1.0;
+                r = Math.Abs(g);
+                return;
+            }
+            double f1 = Math.Abs(f);
+            double g1 = Math.Abs(g);
+            if (f1 > rtmin && f1 < rtmax && g1 > rtmin && g1 < rtmax)
+            {
+                double d = Math.Sqrt(f * f + g * g);
+                cs = f1 / d;
+                r = f < 0 ? -d : d;
+                sn = g / r;
+            }
+            else
+            {
+                double u = Math.Min(safmax, Math.Max(safmin, Math.Max(f1, g1)));
+                double fs = f / u;
+                double gs = g / u;
+                double d = Math.Sqrt(fs * fs + gs * gs);
+                cs = Math.Abs(fs) / d;
+                r = f < 0 ? -d : d;
+                sn = gs / r;
+                r *= u;
+            }
+        }
+
+        /// <summary>
+        /// The factor DLASCL and ZLASCL apply in one pass to multiply by cto / cfrom without
+        /// overflow or underflow; done is false while more passes are needed. cfrom and cto are
+        /// updated to what remains to be applied.
+        /// </summary>
+        private static double ScaleStep(ref double cfrom, ref double cto, out bool done)
+        {
+            double smlnum = DLAMCH('S');
+            double bignum = 1.0 / smlnum;
+            double cfrom1 = cfrom * smlnum;
+            if (cfrom1 == cfrom)
+            {
+                // cfrom is an infinity: the quotient is signed zero or NaN, as it should be.
+                done = true;
+                return cto / cfrom;
+            }
+            double cto1 = cto / bignum;
+            if (cto1 == cto)
+            {
+                // cto is zero or an infinity: multiply by cto itself.
+                done = true;
+                cfrom = 1.0;
+                return cto;
+            }
+            if (Math.Abs(cfrom1) > Math.Abs(cto) && cto != 0.0)
+            {
+                done = false;
+                cfrom = cfrom1;
+                return smlnum;
+            }
+            if (Math.Abs(cto1) > Math.Abs(cfrom))
+            {
+                done = false;
+                cto = cto1;
+                return bignum;
+            }
+            done = true;
+            return cto / cfrom;
+        }
+
+        /// <summary>
+        /// The rows of column j that DLASCL and ZLASCL scale for the storage type: 'G' full,
+        /// 'L' lower triangle, 'U' upper triangle, 'H' upper Hessenberg, 'B' lower half and 'Q'
+        /// upper half of a symmetric band matrix, 'Z' a band matrix in LU band storage.
+        /// </summary>
+        private static void ScaledRows(char type, int kl, int ku, int m, int n, int j, out int first, out int last)
+        {
+            switch (type)
+            {
+                case 'L': first = j; last = m - 1; break;
+                case 'U': first = 0; last = Math.Min(j, m - 1); break;
+                case 'H': first = 0; last = Math.Min(j + 1, m - 1); break;
+                case 'B': first = 0; last = Math.Min(kl, n - 1 - j); break;
+                case 'Q': first = Math.Max(ku - j, 0); last = ku; break;
+                case 'Z': first = Math.Max(kl + ku - j, kl); last = Math.Min(2 * kl + ku, kl + ku + m - 1 - j); break;
+                default: first = 0; last = m - 1; break;
+            }
+        }
+
+        /// <summary>
+        /// The argument checks of DLASCL and ZLASCL: info = -1 for an unknown type, -4 for a zero
+        /// or NaN cfrom, -5 for a NaN cto.
+        /// </summary>
+        private static int CheckScaleArguments(char type, double cfrom, double cto)
+        {
+            if ("GLUHBQZ".IndexOf(type) < 0) return -1;
+            if (cfrom == 0.0 || double.IsNaN(cfrom)) return -4;
+            if (double.IsNaN(cto)) return -5;
+            return 0;
+        }
+
+        /// <summary>
+        /// DLASCL: multiplies the m by n matrix a (stored as type says, see ScaledRows) by
+        /// cto / cfrom, in steps that neither overflow nor underflow.
+        /// </summary>
+        public static void O(char type, int kl, int ku, double cfrom, double cto, int m, int n, Array2D<double> a, out int info)
+        {
+            type = char.ToUpperInvariant(type);
+            info = CheckScaleArguments(type, cfrom, cto);
+            if (info != 0 || n == 0 || m == 0) return;
+            bool done;
+            do
+            {
+                double mul = ScaleStep(ref cfrom, ref cto, out done);
+                for (int j = 0; j < n; j++)
+                {
+                    ScaledRows(type, kl, ku, m, n, j, out int first, out int last);
+                    for (int i = first; i <= last; i++)
+                        a[i, j] *= mul;
+                }
+            } while (!done);
+        }
+
+        /// <summary>
+        /// ZLASCL: DLASCL for a complex matrix.
+        /// </summary>
+        public static void O(char type, int kl, int ku, double cfrom, double cto, int m, int n, Array2D<DoubleComplex> a, out int info)
+        {
+            type = char.ToUpperInvariant(type);
+            info = CheckScaleArguments(type, cfrom, cto);
+            if (info != 0 || n == 0 || m == 0) return;
+            bool done;
+            do
+            {
+                double mul = ScaleStep(ref cfrom, ref cto, out done);
+                for (int j = 0; j < n; j++)
+                {
+                    ScaledRows(type, kl, ku, m, n, j, out int first, out int last);
+                    for (int i = first; i <= last; i++)
+                        a[i, j] = a[i, j] * mul;
+                }
+            } while (!done);
+        }
     }
 }
