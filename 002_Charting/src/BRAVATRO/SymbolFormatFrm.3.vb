@@ -19,9 +19,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
 
 #Region "VARIABLES"
 
-    Friend _fillGroups As FillGroupsStructure
 
-    Private _displayMode As Integer
 
     Private _handlersWired2 As Boolean
 
@@ -86,10 +84,10 @@ Partial Public NotInheritable Class SymbolFormatFrm
 
         For i = 0 To ReportSettings.LastSymbolIndex
             If UseSingleBase = True Then
-                ThisSym = LineRenderer.GetThisSymbol(i, SymbolGroups)
+                ThisSym = LineRenderer.GetCurrentSymbol(i, SymbolGroups)
                 AxisRangeCalculator.DrawSymbolImage(3, ThisSym, _formatButtons(i).Image)
             Else
-                ThisSym = LineRenderer.GetThisSymbol(i, SymbolGroups)
+                ThisSym = LineRenderer.GetCurrentSymbol(i, SymbolGroups)
                 AxisRangeCalculator.DrawSymbolImage(3, ThisSym, _formatButtons(i).Image)
             End If
             ' Pumps messages every 12 buttons (at 0, 12, 24 ...) so the window stays responsive
@@ -244,13 +242,13 @@ Partial Public NotInheritable Class SymbolFormatFrm
         Dim vname As String = CType(s, SpinBoxNC).Name
 
         'Set Max Radius for this group object
-        If vname = SplitSpinBoxNCMaxRadius.Name Then
+        If vname = XRadiusMaxNC.Name Then
             ' CInt rounds the Decimal value to the nearest whole number, with halves going to the
             ' even one, so 12.5 stores 12 and 13.5 stores 14.
-            SymbolGroups.RadiusPctMax = CInt(DirectCast(SplitSpinBoxNCMaxRadius, NumericUpDown).Value)
+            SymbolGroups.RadiusPctMax = CInt(DirectCast(XRadiusMaxNC, NumericUpDown).Value)
             'Set Min Radius for this group object
-        ElseIf vname = SplitSpinBoxNCMinRadius.Name Then
-            SymbolGroups.RadiusPctMin = CInt(DirectCast(SplitSpinBoxNCMinRadius, NumericUpDown).Value)
+        ElseIf vname = XRadiusMinNC.Name Then
+            SymbolGroups.RadiusPctMin = CInt(DirectCast(XRadiusMinNC, NumericUpDown).Value)
         End If
         DoDraw()
     End Sub
