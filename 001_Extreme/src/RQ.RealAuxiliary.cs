@@ -209,25 +209,27 @@ namespace Extreme
             }
             return value;
         }
-            /// <summary>
-        /// DLAMCH: machine parameters of double, the same table as BO&lt;double&gt;'s: 'E' eps,
-        /// 'S' safe minimum, 'B' base, 'P' eps * base, 'N' mantissa digits, 'R' rounding, 'M'
-        /// minimum exponent, 'U' underflow threshold, 'L' maximum exponent, 'O' overflow threshold.
+        /// <summary>
+        /// DLAMCH: machine parameters of IEEE double with rounding: 'E' relative machine
+        /// precision (half the spacing at 1), 'S' safe minimum (the smallest normal number, so
+        /// that its reciprocal does not overflow), 'B' base, 'P' eps * base, 'N' mantissa digits,
+        /// 'R' rounding, 'M' minimum exponent, 'U' underflow threshold, 'L' maximum exponent,
+        /// 'O' overflow threshold.
         /// </summary>
         private static double DLAMCH(char cmach)
         {
             switch (char.ToUpperInvariant(cmach))
             {
                 case 'B': return 2.0;
-                case 'E': return 2.220446049250313E-16;
-                case 'P': return 4.440892098500626E-16;
+                case 'E': return 1.1102230246251565E-16;
+                case 'P': return 2.220446049250313E-16;
                 case 'N': return 53.0;
                 case 'R': return 1.0;
                 case 'M': return -1021.0;
                 case 'U': return 2.225073858507201E-308;
                 case 'L': return 1024.0;
                 case 'O': return double.MaxValue;
-                case 'S': return 5.562684646268003E-309;
+                case 'S': return 2.2250738585072014E-308;
                 default: return double.NaN;
             }
         }
@@ -263,7 +265,7 @@ namespace Extreme
                     if (a[i, j - 1] != 0.0) return j;
             return 0;
         }
-            /// <summary>
+        /// <summary>
         /// DLABAD: would take the square roots of small and large on machines with a very wide
         /// exponent range; for double it leaves both unchanged, as BO's does.
         /// </summary>
@@ -448,7 +450,7 @@ namespace Extreme
                 sum += Math.Abs(x[i]);
             return sum;
         }
-            /// <summary>
+        /// <summary>
         /// DLARTG: generates the plane rotation [cs sn; -sn cs] * [f; g] = [r; 0], with cs &gt;= 0
         /// and r carrying the sign of f; scaled so that no intermediate square overflows.
         /// </summary>
