@@ -5,11 +5,11 @@ Partial Public NotInheritable Class ValueLabelFrm
     Inherits System.Windows.Forms.Form
 
 
-    Private Sub LoadLabelsClick(sender As System.Object, e As System.EventArgs)
+    Private Sub LoadLabelsClick(sender As System.Object, e As System.EventArgs) Handles ImportListButton.Click, ImportListButton2.Click
         Dim Proceed = True
         ' The user is asked to confirm only when the sheet already holds data. An empty sheet is
         ' loaded without a prompt.
-        If ExportHelpers.GetMaxNonEmptyRowExtent(DataSheet(), 0, 1) > 0 Then
+        If ExportHelpers.GetMaxNonEmptyRowExtent(SpreadSheet, 0, 1) > 0 Then
             Proceed = (MessageBox.Show(StringTable2.GetText(319091), StringTable2.GetText(314869), MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = Windows.Forms.DialogResult.Yes)
         End If
         If Proceed Then
@@ -32,15 +32,15 @@ Partial Public NotInheritable Class ValueLabelFrm
                         Line = LabelFile.ReadLine()
                         Num = LineParser.GetColumnCount(Line, StringTable2.GetText(171779), words)
                         If Num >= 2 Then
-                            If row = 0 Then DataSheet().ClearRange(0, 0, DataSheet().NonEmptyRowCount, 2, True)
+                            If row = 0 Then SpreadSheet.ClearRange(0, 0, SpreadSheet.NonEmptyRowCount, 2, True)
                             row = row + 1
                             ' Rows are added 500 at a time when a value would fall past the last
                             ' row. Data starts at row 1.
-                            If row > DataSheet().RowCount Then DataSheet().RowCount += 500
+                            If row > SpreadSheet.RowCount Then SpreadSheet.RowCount += 500
                             ' The split fields are read from index 1, and only the first two
                             ' columns are kept.
-                            ExportHelpers.SetCellValueSafe(DataSheet(), row, 1, words(1))
-                            ExportHelpers.SetCellValueSafe(DataSheet(), row, 2, words(2))
+                            ExportHelpers.SetCellValueSafe(SpreadSheet, row, 1, words(1))
+                            ExportHelpers.SetCellValueSafe(SpreadSheet, row, 2, words(2))
                         End If
                     Loop
                 End If
@@ -53,28 +53,28 @@ Partial Public NotInheritable Class ValueLabelFrm
     End Sub
 
 
-    Private Sub AddLabelClick(sender As System.Object, e As System.EventArgs)
+    Private Sub AddLabelClick(sender As System.Object, e As System.EventArgs) Handles SaveAsListButton.Click
         Dim GrdF As GridForm = AppContext.ChartFormFactory.ActiveForm()
-        Dim name As String = LabelHelpers.NewLabelName()
+        Dim name As String = LabelHelpers.NextValueLabelName()
         If EditNameDescFrm.DoEdit(name, StringTable2.GetText(319331), StringTable2.GetText(319352), Me) = System.Windows.Forms.DialogResult.OK Then
             If Not LabelHelpers.LabelNameExists(0, name) Then
                 LabelHelpers.AddValueLabelList(name)
                 ' AddValueLabelList places the new list at index Cnt, so the sheet contents are
                 ' copied into that last entry.
-                ReadSheetIntoLabelList(GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt))
-                Dim Item As Integer = LabelListBox.Items.Add(GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt).Name)
+                ReadSheetIntoLabelList(GrdF.WorkbookState.LabelLists(GrdF.WorkbookState.LabelCount))
+                Dim Item As Integer = ListNamesBox.Items.Add(GrdF.WorkbookState.LabelLists(GrdF.WorkbookState.LabelCount).Name)
             Else
                 Dim d = MessageBox.Show(StringTable2.GetText(319379), StringTable2.GetText(319537), MessageBoxButtons.OK, MessageBoxIcon.Error)
-                CancelBut.PerformClick()
+                CancelButton.PerformClick()
             End If
         End If
     End Sub
 
 
-    Private Sub DeleteLabelClick(sender As System.Object, e As System.EventArgs)
+    Private Sub DeleteLabelClick(sender As System.Object, e As System.EventArgs) Handles DeleteListButton.Click
         Dim GrdF As GridForm = AppContext.ChartFormFactory.ActiveForm()
         Dim MyResponse As System.Windows.Forms.DialogResult
-        Dim Pos As Integer = LabelListBox.SelectedIndex + _arrayBase
+        Dim Pos As Integer = ListNamesBox.SelectedIndex + _arrayBase
         Dim count As Integer
         Dim varnames(0) As String
         Dim Msg As String
@@ -82,8 +82,8 @@ Partial Public NotInheritable Class ValueLabelFrm
 
         ' varnames is filled from index 1. At most five names are listed, and one extra line is
         ' added when more variables use the list.
-        FindMatchingLabels(GrdF.WorkbookState.Labels(Pos).Name, count, varnames)
-        Title = StringTable2.GetText(319572) & FormatHelpers.AddQuotes(GrdF.WorkbookState.Labels(Pos).Name, False) & StringTable2.GetText(269294)
+        FindMatchingLabels(GrdF.WorkbookState.LabelLists(Pos).Name, count, varnames)
+        Title = StringTable2.GetText(319572) & FormatHelpers.AddQuotes(GrdF.WorkbookState.LabelLists(Pos).Name, False) & StringTable2.GetText(269294)
         Msg = StringTable2.GetText(319621)
         Msg = Msg & StringTable2.GetText(319708)
         Msg = Msg & StringTable2.GetText(319852)
@@ -112,58 +112,58 @@ Partial Public NotInheritable Class ValueLabelFrm
 
             ' Each later entry is shifted down one slot as a clone, so no two slots refer to the
             ' same list object. Slot Cnt is then dropped by the ReDim below.
-            For J As Integer = Pos To GrdF.WorkbookState.Cnt - 1
-                GrdF.WorkbookState.Labels(J) = CType(GrdF.WorkbookState.Labels(J + 1).Clone(), ImportSettings.ValueLabelListType)
+            For J As Integer = Pos To GrdF.WorkbookState.LabelCount - 1
+                GrdF.WorkbookState.LabelLists(J) = CType(GrdF.WorkbookState.LabelLists(J + 1).Clone(), ImportSettings.ValueLabelListType)
             Next J
 
-            GrdF.WorkbookState.Cnt = GrdF.WorkbookState.Cnt - 1
-            ReDim Preserve GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt)
+            GrdF.WorkbookState.LabelCount = GrdF.WorkbookState.LabelCount - 1
+            ReDim Preserve GrdF.WorkbookState.LabelLists(GrdF.WorkbookState.LabelCount)
             Dim NewPos As Integer
             ' If the last entry was deleted, the selection moves to the new last entry. Otherwise
             ' it stays at Pos, which now holds the entry that followed. For example, with Cnt = 4
             ' and Pos = 4, Cnt becomes 3 and NewPos is 3.
-            If Pos = GrdF.WorkbookState.Cnt + 1 Then
-                NewPos = GrdF.WorkbookState.Cnt
+            If Pos = GrdF.WorkbookState.LabelCount + 1 Then
+                NewPos = GrdF.WorkbookState.LabelCount
             Else
                 NewPos = Pos
             End If
             ' The list box is updated only after the array has shrunk, so list positions and array
             ' positions line up again.
-            LabelListBox.Items.RemoveAt(Pos - _arrayBase)
-            LabelListBox.SelectedIndex = NewPos - _arrayBase
+            ListNamesBox.Items.RemoveAt(Pos - _arrayBase)
+            ListNamesBox.SelectedIndex = NewPos - _arrayBase
             UpdateButtonsEnabled()
-            GrdF.WorkbookState.Modified = True
+            GrdF.WorkbookState.IsTruncated = True
         End If
     End Sub
 
 
-    Private Sub DuplicateLabelClick(sender As System.Object, e As System.EventArgs)
+    Private Sub DuplicateLabelClick(sender As System.Object, e As System.EventArgs) Handles DuplicateListButton.Click
         Dim GrdF As GridForm = AppContext.ChartFormFactory.ActiveForm()
         Dim name As String
         Dim J As Integer = 1
-        Dim Pos As Integer = LabelListBox.SelectedIndex + _arrayBase
+        Dim Pos As Integer = ListNamesBox.SelectedIndex + _arrayBase
         ' The array grows by one, and a clone of the selected list goes into the new last slot
         ' before its name is chosen.
-        GrdF.WorkbookState.Cnt = GrdF.WorkbookState.Cnt + 1
-        ReDim Preserve GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt)
-        GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt) = CType(GrdF.WorkbookState.Labels(Pos).Clone(), ImportSettings.ValueLabelListType)
+        GrdF.WorkbookState.LabelCount = GrdF.WorkbookState.LabelCount + 1
+        ReDim Preserve GrdF.WorkbookState.LabelLists(GrdF.WorkbookState.LabelCount)
+        GrdF.WorkbookState.LabelLists(GrdF.WorkbookState.LabelCount) = CType(GrdF.WorkbookState.LabelLists(Pos).Clone(), ImportSettings.ValueLabelListType)
         ' J counts up from 1 until the built name is free, so the first free numbered variant of
         ' the original name is used.
         Do
-            name = StringTable2.GetText(320769) & CStr(J) & StringTable2.GetText(320780) & GrdF.WorkbookState.Labels(Pos).Name & StringTable2.GetText(36886)
-            If LabelHelpers.IsLabelNameFree(name, 0) Then Exit Do
+            name = StringTable2.GetText(320769) & CStr(J) & StringTable2.GetText(320780) & GrdF.WorkbookState.LabelLists(Pos).Name & StringTable2.GetText(36886)
+            If Not LabelHelpers.LabelNameExists(0, name) Then Exit Do
             J = J + 1
         Loop
-        GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt).Name = name
-        Dim Item = LabelListBox.Items.Add(GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt).Name)
-        GrdF.WorkbookState.Modified = True
+        GrdF.WorkbookState.LabelLists(GrdF.WorkbookState.LabelCount).Name = name
+        Dim Item = ListNamesBox.Items.Add(GrdF.WorkbookState.LabelLists(GrdF.WorkbookState.LabelCount).Name)
+        GrdF.WorkbookState.IsTruncated = True
     End Sub
 
 
-    Private Sub EditLabelClick(sender As System.Object, e As System.EventArgs)
-        Dim Pos As Integer = LabelListBox.SelectedIndex + _arrayBase
+    Private Sub EditLabelClick(sender As System.Object, e As System.EventArgs) Handles RenameListButton.Click
+        Dim Pos As Integer = ListNamesBox.SelectedIndex + _arrayBase
         Dim MyResponse As System.Windows.Forms.DialogResult
-        With AppContext.ChartFormFactory.ActiveForm().WorkbookState.Labels(Pos)
+        With AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelLists(Pos)
             Dim Name As String = .Name
             Dim Proceed = True
             Dim count As Integer
@@ -209,8 +209,8 @@ Partial Public NotInheritable Class ValueLabelFrm
 
                         If Not LabelHelpers.LabelNameExists(Pos, Name) Then
                             .Name = Name
-                            LabelListBox.Items(Pos - _arrayBase) = .Name
-                            AppContext.ChartFormFactory.ActiveForm().WorkbookState.Modified = True
+                            ListNamesBox.Items(Pos - _arrayBase) = .Name
+                            AppContext.ChartFormFactory.ActiveForm().WorkbookState.IsTruncated = True
                             Exit Do
                         End If
 
@@ -225,41 +225,41 @@ Partial Public NotInheritable Class ValueLabelFrm
     End Sub
 
 
-    Private Sub InsertLabelClick(sender As System.Object, e As System.EventArgs)
+    Private Sub InsertLabelClick(sender As System.Object, e As System.EventArgs) Handles NewListButton.Click
         Dim GrdF As GridForm = AppContext.ChartFormFactory.ActiveForm()
-        Dim name As String = LabelHelpers.NewLabelName()
+        Dim name As String = LabelHelpers.NextValueLabelName()
         If EditNameDescFrm.DoEdit(name, StringTable2.GetText(319331), StringTable2.GetText(319352), Me) = System.Windows.Forms.DialogResult.OK Then
 
             ' Unlike AddLabelClick, this does not copy the sheet into the new list. It selects the
             ' new entry and then confirms the form.
             If Not LabelHelpers.LabelNameExists(0, name) Then
                 LabelHelpers.AddValueLabelList(name)
-                Dim Item = LabelListBox.Items.Add(GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt).Name)
-                LabelListBox.SelectedItem = GrdF.WorkbookState.Labels(GrdF.WorkbookState.Cnt).Name
+                Dim Item = ListNamesBox.Items.Add(GrdF.WorkbookState.LabelLists(GrdF.WorkbookState.LabelCount).Name)
+                ListNamesBox.SelectedItem = GrdF.WorkbookState.LabelLists(GrdF.WorkbookState.LabelCount).Name
                 UpdateButtonsEnabled()
-                GrdF.WorkbookState.Modified = True
-                OK.PerformClick()
+                GrdF.WorkbookState.IsTruncated = True
+                OkButton.PerformClick()
             Else
                 Dim d = MessageBox.Show(StringTable2.GetText(319379), StringTable2.GetText(319537), MessageBoxButtons.OK, MessageBoxIcon.Error)
-                CloseBut.PerformClick()
+                CancelButton.PerformClick()
             End If
         End If
     End Sub
 
 
-    Private Sub ListSelectionChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ListSelectionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListNamesBox.SelectedIndexChanged
 
         ' The list maps to Labels by adding _arrayBase, and only array entries from 1 up are shown
         ' in the sheet. With _arrayBase = 1, SelectedIndex 0 shows Labels(1), and SelectedIndex -1
         ' (no selection) maps to 0 and clears the sheet instead.
-        If LabelListBox.SelectedIndex >= 1 - _arrayBase Then
-            Call ShowLabelListInSheet(AppContext.ChartFormFactory.ActiveForm().WorkbookState.Labels(LabelListBox.SelectedIndex + _arrayBase))
-            LabelName.Text = StringTable2.GetText(275789) & FormatHelpers.AddQuotes(CStr(LabelListBox.SelectedItem), False) & StringTable2.GetText(318739)
+        If ListNamesBox.SelectedIndex >= 1 - _arrayBase Then
+            Call PutListOnSheet(AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelLists(ListNamesBox.SelectedIndex + _arrayBase))
+            ListLabel.Text = StringTable2.GetText(275789) & FormatHelpers.AddQuotes(CStr(ListNamesBox.SelectedItem), False) & StringTable2.GetText(318739)
         Else
 
 
-            DataSheet().ClearRange(0, 0, DataSheet().RowCount, DataSheet().ColumnCount, True)
-            LabelName.Text = StringTable2.GetText(317775)
+            SpreadSheet.ClearRange(0, 0, SpreadSheet.RowCount, SpreadSheet.ColumnCount, True)
+            ListLabel.Text = StringTable2.GetText(317775)
 
         End If
 
@@ -267,7 +267,7 @@ Partial Public NotInheritable Class ValueLabelFrm
     End Sub
 
 
-    Private Sub FileNameLeave(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub FileNameLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles FileBrowseButton.Click
 
         Dim fName As String = ""
         Try
@@ -278,7 +278,7 @@ Partial Public NotInheritable Class ValueLabelFrm
             ' casing does not reload it.
             If UCase(fName) <> UCase(_currentLabelName) Then
                 _currentLabelName = fName
-                FnameBox.Text = fName
+                FilePathTextBox.Text = fName
                 ApplyValueLabelInput(fName)
             End If
         Catch exn As Exception
