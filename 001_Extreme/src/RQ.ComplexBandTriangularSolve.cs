@@ -89,12 +89,12 @@ namespace Extreme
 
             //     Determine machine dependent parameters to control overflow.
 
-            smlnum = BO<double>.DLAMCH('S');
+            smlnum = RQ.DLAMCH('S');
             // bignum is kept as the exact reciprocal of smlnum after each adjustment, so the two
             // thresholds always bracket the same range.
             bignum = 1d / smlnum;
-            BO<double>.Ignore(ref smlnum, ref bignum);
-            smlnum = smlnum / BO<double>.DLAMCH('P');
+            RQ.Ignore(ref smlnum, ref bignum);
+            smlnum = smlnum / RQ.DLAMCH('P');
             bignum = 1d / smlnum;
             // scale starts at 1 and is only ever multiplied by factors at most 1, or set to 0 on a
             // zero pivot.

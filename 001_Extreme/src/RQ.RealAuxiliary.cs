@@ -216,7 +216,7 @@ namespace Extreme
         /// 'R' rounding, 'M' minimum exponent, 'U' underflow threshold, 'L' maximum exponent,
         /// 'O' overflow threshold.
         /// </summary>
-        private static double DLAMCH(char cmach)
+        internal static double DLAMCH(char cmach)
         {
             switch (char.ToUpperInvariant(cmach))
             {
@@ -269,7 +269,7 @@ namespace Extreme
         /// DLABAD: would take the square roots of small and large on machines with a very wide
         /// exponent range; for double it leaves both unchanged, as BO's does.
         /// </summary>
-        private static void Ignore(ref double small, ref double large)
+        internal static void Ignore(ref double small, ref double large)
         {
         }
 
@@ -608,6 +608,20 @@ namespace Extreme
                         a[i, j] = a[i, j] * mul;
                 }
             } while (!done);
+        }
+            /// <summary>
+        /// DLAPY3: sqrt(x^2 + y^2 + z^2) after dividing by the largest magnitude, so the squares
+        /// cannot overflow; 0 when all three are zero.
+        /// </summary>
+        internal static double AB(double x, double y, double z)
+        {
+            double xabs = Math.Abs(x);
+            double yabs = Math.Abs(y);
+            double zabs = Math.Abs(z);
+            double w = Math.Max(xabs, Math.Max(yabs, zabs));
+            if (w == 0.0)
+                return xabs + yabs + zabs;
+            return w * Math.Sqrt((xabs / w) * (xabs / w) + (yabs / w) * (yabs / w) + (zabs / w) * (zabs / w));
         }
     }
 }
