@@ -187,9 +187,9 @@ namespace Extreme
 				if (kase == 0)
 					break;
 				if (kase == normalKase)
-					O(triangle, TransposeOperation.None, diagonal, normIn, size, bandwidth, matrix, work, out scale, realWork, out info);
+					ZLATBS(triangle, TransposeOperation.None, diagonal, normIn, size, bandwidth, matrix, work, out scale, realWork, out info);
 				else
-					O(triangle, TransposeOperation.ConjugateTranspose, diagonal, normIn, size, bandwidth, matrix, work, out scale, realWork, out info);
+					ZLATBS(triangle, TransposeOperation.ConjugateTranspose, diagonal, normIn, size, bandwidth, matrix, work, out scale, realWork, out info);
 				normIn = MatrixNorm.OneNorm;
 				if (scale != 1.0)
 				{
