@@ -35,7 +35,7 @@ Partial Friend NotInheritable Class ImportForm
                     If (HasError) Then Exit Sub
                     ' The sheet is reset and recalculated only when the first table left rows in
                     ' the active sheet.
-                    If (AppContext.ChartFormFactory.ActiveForm().CellTable.UsedRows > 0) Then
+                    If (AppContext.ChartFormFactory.ActiveForm().TransformTable.UsedRows > 0) Then
                         ExportHelpers.ResetWorksheet(True)
                         FormulaHelpers.RecalculateGrid(True)
                     End If
