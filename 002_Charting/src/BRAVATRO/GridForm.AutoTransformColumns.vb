@@ -11,7 +11,8 @@ Partial Public NotInheritable Class GridForm
         Else
             For e As Integer = 1 To TransformTable.Count
                 If TransformTable.Items(e).VarCount = Col Then
-                    Charting.FormulaHelpers.RecalcTransform(False, TransformTable.Items(e), False)
+                    ' As RecalculateGrid does for each row of the table.
+                    Charting.FormulaHelpers.TryApplyFormula(Col, CStr(Charting.ExportHelpers.GetFieldValue(Charting.ImportSettings.VariableField.Header2, Col)), TransformTable.Items(e).Format = Charting.ImportSettings.ValueFormat.Valid, TransformTable.Items(e).HasValueLabels)
                 End If
             Next e
         End If
