@@ -145,21 +145,21 @@ Partial Module ColorConversion
 
 		X = 1
 
-		' ICL.Items, ICL.Labels and both control collections must accept indexes 1 to 10.
+		' ICL.ItemColors, ICL.Labels and both control collections must accept indexes 1 to 10.
 		For g As Int32 = 1 To 10
 
-			' IC is reset before GetItemColors receives the item, so nothing is carried over from
+			' ColorCount is reset before GetItemColors receives the item, so nothing is carried over from
 			' an earlier pass.
-			ICL.Items(g).IC = Tolerances.UnsetValue
+			ICL.ItemColors(g).ColorCount = Tolerances.UnsetValue
 			Dim Ic As Int32 = -1
 			Dim colorValue As Int32 = Tolerances.UnsetValue
 
-			GetItemColors(Ic, colorValue, ICL.Items(g))
+			GetItemColors(Ic, colorValue, ICL.ItemColors(g))
 
 			Dim swatches As Object = PNL.Controls(ResourceStrings.GetString(532647))
-			' X is read only after GetItemColors has run, so it reflects whatever that call left
+			' ExtraValue is read only after GetItemColors has run, so it reflects whatever that call left
 			' in the item. It is treated as an OLE colour value.
-			CallByName(swatches(g), ResourceStrings.GetString(532579), CallType.Let, ColorTranslator.FromOle(ICL.Items(g).X))
+			CallByName(swatches(g), ResourceStrings.GetString(532579), CallType.Let, ColorTranslator.FromOle(ICL.ItemColors(g).ExtraValue))
 			Dim captions As Object = PNL.Controls(ResourceStrings.GetString(532656))
 			' The property is set by late binding, so a wrong resource name fails only at run
 			' time.

@@ -9,6 +9,8 @@ Partial Module PlotData
         Public ItemColors() As ColorType
         Public LinkSource As Integer
         Public StyleNumber As Integer
+        ''' <summary>The caption shown beside each of the ten colors.</summary>
+        Public Labels() As String
     End Structure
 End Module
 End Namespace
