@@ -509,6 +509,11 @@ Public NotInheritable Class Symbol3DFrm
         Me.Close()
     End Sub
 
+    ''' <summary>Save puts the edited symbol first in the list of symbol choices, which is written out.</summary>
+    Private Sub Btn_Save_Click(ByVal sender As Object, ByVal e As EventArgs)
+        ColorConversion.PushSymbol(_symbolSettings)
+    End Sub
+
     ''' <summary>Cancel discards the edit: the caller puts its own groups back when _loadingFlag is True.</summary>
     Private Sub CancelBtn_Click(ByVal sender As Object, ByVal e As EventArgs)
         _loadingFlag = True

@@ -248,6 +248,14 @@ Partial Public NotInheritable Class SymbolFormatFrm
     End Sub
 
     ''' <summary>Shows a radius percentage in its spin box (0 to 500), the value kept inside that range.</summary>
+    ''' <summary>
+    ''' Draws the form's sample: the current group's symbol goes to the ghost graph of the chart the
+    ''' dialog formats, once the dialog has been set up.
+    ''' </summary>
+    Private Sub DoDraw()
+        AxisRangeCalculator.UpdateGhostGraph(_handlersWired, _formType, LineRenderer.GetCurrentSymbol(SymbolGroups))
+    End Sub
+
     Private Sub SetupNCSpinner(ByVal spinner As SpinBoxNC, ByVal value As Integer)
         spinner.Minimum = 0
         spinner.Maximum = 500

@@ -235,6 +235,14 @@ Partial Module LineRenderer
         Return GetCurrentSymbol(symbolGroups)
     End Function
 
+    ''' <summary>
+    ''' The symbol a symbol dialog shows for group groupIndex: a copy of the edited symbol, so that
+    ''' drawing it leaves the edit unchanged.
+    ''' </summary>
+    Friend Function GetDisplaySymbol(ByVal groupIndex As Integer, ByVal symbol As SymbolStructure) As SymbolStructure
+        Return CType(symbol.Clone, SymbolStructure)
+    End Function
+
     ''' <summary>Sets symbol to the defaults of the given shape in the given colour (SymbolStructure.Initialize).</summary>
     Friend Sub InitializeSymbol(ByRef symbol As SymbolStructure, ByVal shape As BRAVATRO.Enums._SymbolShapes, ByVal color As Color)
         symbol.Initialize(CInt(shape), color)
