@@ -46,6 +46,26 @@ Partial Module AxisRangeCalculator
     End Sub
 
     ''' <summary>
+    ''' Writes a pie label as DrawText writes a text line. With RotationType 0 the text keeps its own
+    ''' rotation; any other rotation type turns it by angle, the middle of its slice in degrees.
+    ''' </summary>
+    Public Sub DrawPieText(ByVal textLine As ChartStructures.TextPieLineStructure, ByVal width As Single, ByVal height As Single, ByVal x As Single, ByVal y As Single, ByVal mode As Integer, ByRef g As Graphics, ByVal angle As Single)
+        Dim line As New ChartStructures.TextLineStructure
+        line.Text = textLine.Text
+        line.Font = textLine.Font
+        line.Color = textLine.Color
+        line.Transparency = textLine.Transparency
+        line.LayType = textLine.LayType
+        line.HortAlign = textLine.HortAlign
+        line.Rotation = If(textLine.Rotation Is Nothing, Nothing, DirectCast(textLine.Rotation.Clone(), Integer()))
+        If textLine.RotationType <> 0 Then
+            If line.Rotation Is Nothing OrElse line.LayType > line.Rotation.GetUpperBound(0) Then ReDim Preserve line.Rotation(line.LayType)
+            line.Rotation(line.LayType) = CInt(angle)
+        End If
+        DrawText(line, width, height, x, y, mode, g)
+    End Sub
+
+    ''' <summary>
     ''' Draws a symbol in the middle of a button's picture (a new picture of the old one's size, 24 by 24 when
     ''' there is none): mode 0 on a clear ground, other modes on white.
     ''' </summary>
