@@ -169,7 +169,7 @@ namespace Extreme
             // A fresh vector starts at zero, which matters because the sparse solve writes only
             // the positions it reaches.
             DenseVector result = Vector.Create(rightHandSide.Length);
-            SolveSparse((ISparseVectorAccessor<double>)rightHandSide, result);
+            SolveSparse((QO<double>)rightHandSide, result);
             return result;
         }
         DenseVector ISparseSingularLUDecomposition.Solve(SparseVector rightHandSide, DenseVector solution)
@@ -177,7 +177,7 @@ namespace Extreme
             // The sparse solve writes only the positions it reaches, so stale values must be
             // cleared first.
             solution.SetToZero();
-            var solverIndex = SolveSparse((ISparseVectorAccessor<double>)rightHandSide, solution);
+            var solverIndex = SolveSparse((QO<double>)rightHandSide, solution);
             // Undoes the column ordering so the solution is returned in the original unknown
             // order.
             ColumnPermutation.ApplyInverse((IList<double>)solution);
@@ -185,7 +185,7 @@ namespace Extreme
         }
 
         /// <include file='Inc/SparseSingularLUDecomposition.xml' path='SparseSingularLUDecomposition/Method[@name="SolveSparse(SparseVector,SparseVector)"]/*' />
-        internal SparseVector SolveSparse(ISparseVectorAccessor<double> rightHandSide, SparseVector solution)
+        internal SparseVector SolveSparse(QO<double> rightHandSide, SparseVector solution)
         {
             // Scratch arrays sized to the right-hand side; values are stored by position and
             // indices holds the nonzero pattern.
@@ -194,26 +194,26 @@ namespace Extreme
             var count = SolveSparse(rightHandSide, xStorage, xIndices);
             // Positions come back in traversal order, so they are sorted before being appended in
             // increasing order.
-            ArrayHelper.Sort(xIndices, 0, count);
-            solution.SetCapacity(count);
+            Array.Sort(xIndices, 0, count);
+            solution.Resize(count);
             var solutionMemory = solution.SetValue(0);
             for (int i = 0; i < count; i++)
             {
                 var ii = xIndices[i];
-                solution.AppendValue(xStorage[ii], ii);
+                solution.AppendEntry(xStorage[ii], ii);
             }
             return solution;
         }
 
         /// <include file='Inc/SparseSingularLUDecomposition.xml' path='SparseSingularLUDecomposition/Method[@name="SolveSparse(ISparseVector)"]/*' />
-        internal int SolveSparse(ISparseVectorAccessor<double> rightHandSide, DenseVector solution)
+        internal int SolveSparse(QO<double> rightHandSide, DenseVector solution)
         {
             int[] xIndices = new int[solution.Length];
             return SolveSparse(rightHandSide, solution.StorageArray, xIndices);
         }
 
         /// <include file='Inc/SparseSingularLUDecomposition.xml' path='SparseSingularLUDecomposition/Method[@name="SolveSparse(ISparseVector,Double[],Int32[])"]/*' />
-        internal int SolveSparse(ISparseVectorAccessor<double> rightHandSide, double[] solution, int[] indices)
+        internal int SolveSparse(QO<double> rightHandSide, double[] solution, int[] indices)
         {
             // Factors with threshold 1 only if no decomposition has happened yet; otherwise this
             // call does nothing.
@@ -222,15 +222,15 @@ namespace Extreme
                 throw new MatrixSingularException();
 
             // Permute the RHS into the solution array in the correct order
-            var rhsMem = rightHandSide.Accessor();
-            double[] data = rhsMem.Data;
-            int rhsStart = rhsMem.Start;
-            int rhsCount = rhsMem.Count;
+            var rhsMem = rightHandSide.FE();
+            double[] data = rhsMem.Values;
+            int rhsStart = rhsMem.Beg;
+            int rhsCount = rhsMem.Size;
             for (int i = 0; i < rhsCount; i++)
             {
                 // Each nonzero row of b is mapped to its permuted position, and that position also
                 // becomes part of the nonzero pattern.
-                indices[i] = RowPermutation.Inverse(rhsMem.Indices[rhsStart + i]);
+                indices[i] = RowPermutation.Inverse(rhsMem.Indexes[rhsStart + i]);
                 solution[indices[i]] = data[rhsStart + i];
             }
 
