@@ -455,7 +455,7 @@ namespace Extreme.Mathematics
 
         #region Copies
 
-        public Matrix Clone()
+        public virtual Matrix Clone()
         {
             return CopyTo(Create(rowCount, columnCount), TransposeOperation.None);
         }

@@ -50,6 +50,14 @@ namespace Extreme.Mathematics.LinearAlgebra
         }
 
         /// <summary>
+        /// A sparse copy with storage of its own.
+        /// </summary>
+        public override Matrix Clone()
+        {
+            return new SparseCompressedColumnMatrix((SparseCompressedColumnMatrix<double>)data.Clone(CloningMethod.Exact));
+        }
+
+        /// <summary>
         /// The fill-reducing column ordering of the matrix.
         /// </summary>
         internal Permutation GetColumnOrdering()
