@@ -132,6 +132,23 @@ namespace Extreme.Mathematics
         }
 
         /// <summary>
+        /// Creates a sparse matrix in compressed column storage with no nonzero elements.
+        /// </summary>
+        public static SparseCompressedColumnMatrix CreateSparse(int rowCount, int columnCount)
+        {
+            return new SparseCompressedColumnMatrix(Generic.Matrix<double>.CreateSparse(rowCount, columnCount));
+        }
+
+        /// <summary>
+        /// Creates a sparse matrix in compressed column storage with room for
+        /// <paramref name="nonzeroCount"/> entries.
+        /// </summary>
+        public static SparseCompressedColumnMatrix CreateSparse(int rowCount, int columnCount, int nonzeroCount)
+        {
+            return new SparseCompressedColumnMatrix(rowCount, columnCount, nonzeroCount);
+        }
+
+        /// <summary>
         /// Creates a lower triangular band matrix with <paramref name="bandwidth"/> diagonals
         /// below the main diagonal.
         /// </summary>

@@ -152,6 +152,14 @@ namespace Extreme.Mathematics
         }
 
         /// <summary>
+        /// Creates a sparse vector whose only nonzero element is a one at <paramref name="index"/>.
+        /// </summary>
+        public static SparseVector CreateSparseUnitVector(int length, int index)
+        {
+            return new SparseVector(length, new[] { index }, new[] { 1.0 });
+        }
+
+        /// <summary>
         /// The length of an array that may be <c>null</c>, for constructors that check the array
         /// in their body.
         /// </summary>
