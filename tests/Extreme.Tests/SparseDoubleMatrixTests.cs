@@ -27,6 +27,16 @@ namespace Extreme.Tests
         }
 
         [Fact]
+        public void SparseTransposeStaysSparse()
+        {
+            var at = (SparseCompressedColumnMatrix)Sample().Transpose();
+            Assert.Equal(4.0, at[0, 2]);
+            Assert.Equal(1.0, at[2, 0]);
+            Assert.Equal(0.0, at[2, 1]);
+            Assert.Equal(5, at.NonzeroCount);
+        }
+
+        [Fact]
         public void SparseLUSolvesAndGivesTheDeterminant()
         {
             var a = Sample();

@@ -24,6 +24,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             : base(data.RowCount, data.ColumnCount, MatrixStructure.General, MatrixTriangle.Upper, MatrixDiagonal.NonUnitDiagonal)
         {
             this.data = data;
+            nonzeroCount = data.NonzeroCount;
         }
 
         /// <summary>
@@ -42,11 +43,29 @@ namespace Extreme.Mathematics.LinearAlgebra
         protected override void SparseSetValue(double value, int row, int column)
         {
             data[row, column] = value;
+            nonzeroCount = data.NonzeroCount;
         }
 
         public override void InsertEntry(double value, int row, int column)
         {
             data.InsertEntry(value, row, column);
+            nonzeroCount = data.NonzeroCount;
+        }
+
+        /// <summary>
+        /// The transpose, in compressed column storage of its own.
+        /// </summary>
+        public override Matrix Transpose()
+        {
+            return new SparseCompressedColumnMatrix((SparseCompressedColumnMatrix<double>)data.Transpose());
+        }
+
+        /// <summary>
+        /// Drops the unused room in the storage arrays.
+        /// </summary>
+        public void Compact()
+        {
+            data.Compact();
         }
 
         /// <summary>
