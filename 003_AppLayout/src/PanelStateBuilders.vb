@@ -10,7 +10,8 @@ Partial Module LabelLayout
     ''' and with a number value AddButton; (range, caption, value, list, tag ...) is AddRange and
     ''' (range, packed values, packed text) AddMultiValue; (type, caption, value, tag, width, top,
     ''' left) is AddTextInput; (caption, value, list, tag ...) is AddPowerComboBox; a caption alone
-    ''' is a heading.
+    ''' is a heading; (type, caption, list text[, width], top, left) for AddField, AddInput and
+    ''' AddTextControl is AddComboBox with no value, as their callers pass plain captions there.
     ''' </summary>
     Partial Public Structure PanelState
 
@@ -226,11 +227,11 @@ Partial Module LabelLayout
         Public Function AddField(ByVal buttonType As Enums._ButtonType, ByVal packedValues As String, ByVal packedText As String) As String
             Return AddButton2(buttonType, packedValues, packedText)
         End Function
-        Public Function AddField(ByVal buttonType As Enums._ButtonType, ByVal packedValues As String, ByVal packedText As String, ByVal topPosition As Integer, ByVal leftPosition As Integer) As String
-            Return AddButton2(buttonType, packedValues, packedText, topPosition, leftPosition)
+        Public Function AddField(ByVal buttonType As Enums._ButtonType, ByVal caption As String, ByVal listText As String, ByVal topPosition As Integer, ByVal leftPosition As Integer) As String
+            Return AddComboBox(buttonType, caption, "", 0, 0, listText, 0, topPosition, leftPosition)
         End Function
-        Public Function AddField(ByVal buttonType As Enums._ButtonType, ByVal packedValues As String, ByVal packedText As String, ByVal width As Integer, ByVal topPosition As Integer, ByVal leftPosition As Integer) As String
-            Return AddButton2(buttonType, packedValues, packedText, width, topPosition, leftPosition)
+        Public Function AddField(ByVal buttonType As Enums._ButtonType, ByVal caption As String, ByVal listText As String, ByVal width As Integer, ByVal topPosition As Integer, ByVal leftPosition As Integer) As String
+            Return AddComboBox(buttonType, caption, "", 0, 0, listText, width, topPosition, leftPosition)
         End Function
 
         Public Function AddFormulaButton(ByVal buttonType As Enums._ButtonType, ByVal caption As String, ByVal value As Integer, ByVal choice As Integer, ByVal selection As Integer, ByVal listText As String, ByVal width As Integer) As String
@@ -257,8 +258,8 @@ Partial Module LabelLayout
         Public Function AddInput(ByVal buttonType As Enums._ButtonType, ByVal packedValues As String, ByVal packedText As String, ByVal topPosition As Integer, ByVal leftPosition As Integer) As String
             Return AddButton2(buttonType, packedValues, packedText, topPosition, leftPosition)
         End Function
-        Public Function AddInput(ByVal buttonType As Enums._ButtonType, ByVal packedValues As String, ByVal packedText As String, ByVal width As Integer, ByVal topPosition As Integer, ByVal leftPosition As Integer) As String
-            Return AddButton2(buttonType, packedValues, packedText, width, topPosition, leftPosition)
+        Public Function AddInput(ByVal buttonType As Enums._ButtonType, ByVal caption As String, ByVal listText As String, ByVal width As Integer, ByVal topPosition As Integer, ByVal leftPosition As Integer) As String
+            Return AddComboBox(buttonType, caption, "", 0, 0, listText, width, topPosition, leftPosition)
         End Function
 
         Public Function AddInputBox(ByVal buttonType As Enums._ButtonType, ByVal caption As String, ByVal value As String, ByVal choice As Integer, ByVal selection As Integer) As String
@@ -569,8 +570,8 @@ Partial Module LabelLayout
             Return AddTextInput(buttonType, caption, value, selection, width, topPosition, leftPosition)
         End Function
 
-        Public Function AddTextControl(ByVal buttonType As Enums._ButtonType, ByVal packedValues As String, ByVal packedText As String, ByVal topPosition As Integer, ByVal leftPosition As Integer) As String
-            Return AddButton2(buttonType, packedValues, packedText, topPosition, leftPosition)
+        Public Function AddTextControl(ByVal buttonType As Enums._ButtonType, ByVal caption As String, ByVal listText As String, ByVal topPosition As Integer, ByVal leftPosition As Integer) As String
+            Return AddComboBox(buttonType, caption, "", 0, 0, listText, 0, topPosition, leftPosition)
         End Function
         Public Function AddTextControl(ByVal buttonType As Enums._ButtonType, ByVal packedValues As String, ByVal packedText As String, ByVal width As Integer, ByVal topPosition As Integer, ByVal leftPosition As Integer) As String
             Return AddButton2(buttonType, packedValues, packedText, width, topPosition, leftPosition)
