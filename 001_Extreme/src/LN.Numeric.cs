@@ -84,7 +84,7 @@ namespace Extreme
         /// The number of nonzeros in each column of the Cholesky factor of the matrix of order
         /// <paramref name="n"/> whose lower triangle has the pattern <paramref name="lower"/>.
         /// </summary>
-        private static int[] YF(int n, int m, CompressedColumnPattern lower, PQ tree)
+        internal static int[] YF(int n, int m, CompressedColumnPattern lower, PQ tree)
         {
             // Column k of the upper triangle is row k of the lower one.
             CompressedColumnPattern upper = lower.dpj(n, m);
@@ -99,6 +99,17 @@ namespace Extreme
                 counts[k]++;
             }
             return counts;
+        }
+
+        /// <summary>
+        /// The numeric step alone, into a factor laid out elsewhere with the same tree and ordering.
+        /// </summary>
+        internal bool TryNumeric(Permutation permutation, SparseCompressedColumnMatrix<A> factor, PQ tree)
+        {
+            Permutation = permutation;
+            aaq = factor;
+            aar = tree;
+            return dnu();
         }
 
         /// <summary>

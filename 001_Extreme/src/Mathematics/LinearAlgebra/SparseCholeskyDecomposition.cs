@@ -1,11 +1,12 @@
 using System;
+using CompressedColumnSparsityPattern = Extreme.Mathematics.Generic.LinearAlgebra.CompressedColumnPattern;
 
 namespace Extreme.Mathematics.LinearAlgebra {
     internal sealed partial class SparseCholeskyDecomposition : CholeskyDecomposition {
         private double norm;
         private SparseCompressedColumnMatrix L;
         private Eliminator eliminator;
-        private ResizableArray<int> indexBuffer;
+        private VCB<int> indexBuffer;
         private bool[] includeDiagonal;
 
         public SparseCholeskyDecomposition(SparseCompressedColumnMatrix matrix, bool overwrite)
@@ -45,20 +46,20 @@ namespace Extreme.Mathematics.LinearAlgebra {
             // The elimination tree needs the upper-triangle pattern, so entries (i, k) of column k
             // have i < k. A lower-stored matrix is transposed to get it.
             if (A.TriangleMode != MatrixTriangle.Upper)
-                original = original.GetTranspose(n, n);
+                original = original.dpj(n, n);
 
-            var perm = original.Permute(n, Permutation.GetInverse());
+            var perm = original.dpk(n, Permutation.GetInverse());
 
             eliminator = new Eliminator(n, perm);
 
             // The column pointers of L come from the transposed permuted pattern and the
             // elimination tree.
-            int[] newColumnPointers = SymbolicL(n, n, perm.GetTranspose(n, n), eliminator);
+            int[] newColumnPointers = SymbolicL(n, n, perm.dpj(n, n), eliminator);
 
             LowerTriangularFactor = L = new SparseCompressedColumnMatrix(
             n,
             n,
-            CompressedColumnSparsityPattern.FromColumnPointers(newColumnPointers),
+            CompressedColumnSparsityPattern.O(newColumnPointers),
             MatrixStructure.LowerTriangular,
             MatrixTriangle.Lower,
             MatrixDiagonal.NonUnitDiagonal);
@@ -96,9 +97,9 @@ namespace Extreme.Mathematics.LinearAlgebra {
         /// </summary>
         public Eliminator(int n, CompressedColumnSparsityPattern pattern) {
             // Elimination tree of A
-            var starts = pattern.ColumnPointers;
-            var ends = pattern.ColumnEnds;
-            var idx = pattern.RowIndices;
+            var starts = pattern.PointerB;
+            var ends = pattern.PointerE;
+            var idx = pattern.RowIndexes;
             parent = new int[n];
 
             var ancestor = new int[n];

@@ -20,6 +20,30 @@ namespace Extreme.Mathematics.LinearAlgebra
         {
         }
 
+        internal SparseCompressedColumnMatrix(int rowCount, int columnCount, CompressedColumnPattern pattern,
+            MatrixStructure structure, MatrixTriangle triangle, MatrixDiagonal diagonal)
+            : this(new SparseCompressedColumnMatrix<double>(rowCount, columnCount, pattern, structure, triangle, diagonal))
+        {
+        }
+
+        internal SparseCompressedColumnMatrix<double> Data
+        {
+            get { return data; }
+        }
+
+        internal CompressedColumnPattern SparsityPattern
+        {
+            get { return data.SparsityPattern; }
+        }
+
+        /// <summary>
+        /// The fill-reducing symmetric ordering used by the Cholesky decomposition.
+        /// </summary>
+        internal Permutation DeterminePermutation()
+        {
+            return data.GetSymmetricOrdering();
+        }
+
         internal SparseCompressedColumnMatrix(SparseCompressedColumnMatrix<double> data)
             : base(data.RowCount, data.ColumnCount, MatrixStructure.General, MatrixTriangle.Upper, MatrixDiagonal.NonUnitDiagonal)
         {

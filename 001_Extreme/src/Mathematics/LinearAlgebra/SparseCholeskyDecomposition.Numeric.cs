@@ -1,0 +1,23 @@
+using Extreme.Mathematics.Generic.LinearAlgebra;
+
+namespace Extreme.Mathematics.LinearAlgebra {
+    partial class SparseCholeskyDecomposition {
+        private PQ tree;
+
+        /// <summary>
+        /// The column counts of L, from the generic sparse Cholesky's elimination analysis.
+        /// </summary>
+        private int[] SymbolicL(int n, int m, CompressedColumnPattern lower, Eliminator eliminator) {
+            tree = new PQ(n, lower.dpj(n, m));
+            return LN<double>.YF(n, m, lower, tree);
+        }
+
+        /// <summary>
+        /// Fills L with the generic up-looking numeric step over the same double storage.
+        /// </summary>
+        private bool TryNumeric() {
+            var A = (SparseCompressedColumnMatrix)BaseMatrix;
+            return new LN<double>(A.Data, false).TryNumeric(Permutation, L.Data, tree);
+        }
+    }
+}
