@@ -88,17 +88,17 @@ Namespace BRAVATRO
             ' A matching prefix or an explicit Type of 1 or 2 forces the editor. Type 1 wins over
             ' the second prefix because this test comes first.
             If a = StringTable2.GetText(268987) Or [Type] = 1 Then
-                AppContext.ChartFormFactory.LogTrans.EditLogTrans(Me, vInfo.Transform, TransColumn)
+                AppContext.ChartFormFactory.LogTrans.ShowForTransform(Me, vInfo.Transform, TransColumn)
             ElseIf a = StringTable2.GetText(269002) Or [Type] = 2 Then
-                AppContext.ChartFormFactory.LogTrans.EditStdTrans(Me, vInfo.Transform, TransColumn)
+                AppContext.ChartFormFactory.LogTrans.ShowForVariable(Me, vInfo.Transform, TransColumn)
             Else
-                ' With no recognised prefix and no forced Type, the editor follows the stored
-                ' delta code; any other code opens nothing.
-                Dim TI3 As ImportSettings.TransInfoType = AppContext.ChartFormFactory.TransInfo.FindDeltaInTransInfo(TransColumn)
-                If TI3.Delta = ImportSettings.TransDeltaCode.Increment Then
-                    AppContext.ChartFormFactory.LogTrans.EditLogTrans(Me, TI3.Formula, TransColumn)
-                ElseIf TI3.Delta = ImportSettings.TransDeltaCode.Decrement Then
-                    AppContext.ChartFormFactory.LogTrans.EditStdTrans(Me, TI3.Formula, TransColumn)
+                ' With no recognised prefix and no forced Type, the formula editor opens; its If-Then
+                ' and Recode buttons hand the formula on to that editor; OK or Cancel opens nothing more.
+                Dim TI3 As ImportSettings.VarInfoResult = AppContext.ChartFormFactory.TransInfo.EditTransform(TransColumn)
+                If TI3.VarInfoModificationCode = ImportSettings.VarTypeEnum.NewIfThenTransformation Then
+                    AppContext.ChartFormFactory.LogTrans.ShowForTransform(Me, TI3.Transform, TransColumn)
+                ElseIf TI3.VarInfoModificationCode = ImportSettings.VarTypeEnum.NewRecodeTransformation Then
+                    AppContext.ChartFormFactory.LogTrans.ShowForVariable(Me, TI3.Transform, TransColumn)
                 End If
             End If
         End Sub

@@ -185,7 +185,7 @@ Partial Public NotInheritable Class GridForm
     ''' Keeps the container's visibility, ShowToolbar and the View menu check in step. The toggle's
     ''' image and tooltip describe the action the next click will take.
     ''' </summary>
-    Private Sub SetPanelExpanded(expanded As Boolean)
+    Friend Sub SetPanelExpanded(expanded As Boolean)
         TrueToolStripContainer.Visible = expanded
         ShowToolbar = expanded
         Menu_View_Panel.Checked = expanded

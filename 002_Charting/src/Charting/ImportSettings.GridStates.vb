@@ -69,18 +69,5 @@ Partial Module ImportSettings
         Dim OriginalText As String
     End Structure
 
-    ''' <summary>Which editor a stored transformation opens in.</summary>
-    Enum TransDeltaCode
-        None = 0
-        Increment
-        Decrement
-    End Enum
-
-    ''' <summary>A stored transformation of a column: its formula and its delta code.</summary>
-    Structure TransInfoType
-        Dim Formula As String
-        Dim Delta As TransDeltaCode
-    End Structure
-
 End Module
 End Namespace
