@@ -144,6 +144,7 @@ Partial Class TransformEditFrm
         Me.Btn_OK.Location = New System.Drawing.Point(771, 5)
         Me.Btn_OK.Margin = New System.Windows.Forms.Padding(5)
         Me.Btn_OK.Name = StringTable2.GetText(44158)
+        Me.Btn_OK.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Btn_OK.Size = New System.Drawing.Size(100, 35)
         Me.Btn_OK.TabIndex = 100
         Me.Btn_OK.Text = StringTable2.GetText(44178)

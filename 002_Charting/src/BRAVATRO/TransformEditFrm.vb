@@ -663,6 +663,11 @@ Partial Public Class TransformEditFrm
         End With
     End Sub
 
+    ''' <summary>Shows the name of the variable whose transformation is edited.</summary>
+    Private Sub ResultVariableUpdate()
+        TB_ResultVar.Text = VarInfo.Name
+    End Sub
+
     Private Sub UpdateVariableInfo()
         Dim Vx As ImportSettings.VarInfoType
 
@@ -692,7 +697,7 @@ Partial Public Class TransformEditFrm
         ' edits leaves no empty undo step.
         If ChangeFlag Then
             Dim VIChange As New CellRangeUndoAction(ImportSettings.VariableField.Header2, Me.Index, Vx)
-            AppContext.ChartFormFactory.ActiveForm().ActiveSheetView.UndoManager.PerformUndoAction(VIChange)
+            AppContext.ChartFormFactory.ActiveForm().ActiveSpread().UndoManager.PerformUndoAction(VIChange)
         End If
     End Sub
 End Class

@@ -509,6 +509,7 @@ Partial Class TransformIfThenFrm
         Me.Btn_Cancel.Location = New System.Drawing.Point(801, 5)
         Me.Btn_Cancel.Margin = New System.Windows.Forms.Padding(5)
         Me.Btn_Cancel.Name = "Btn_Cancel"
+        Me.Btn_Cancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.Btn_Cancel.Size = New System.Drawing.Size(100, 35)
         Me.Btn_Cancel.TabIndex = 2
         Me.Btn_Cancel.Text = "Cancel (Alt + C)"
@@ -520,6 +521,7 @@ Partial Class TransformIfThenFrm
         Me.Btn_OK.Location = New System.Drawing.Point(696, 5)
         Me.Btn_OK.Margin = New System.Windows.Forms.Padding(5)
         Me.Btn_OK.Name = "Btn_OK"
+        Me.Btn_OK.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Btn_OK.Size = New System.Drawing.Size(100, 35)
         Me.Btn_OK.TabIndex = 1
         Me.Btn_OK.Text = "Ok (Alt + O)"

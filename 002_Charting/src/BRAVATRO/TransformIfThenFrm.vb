@@ -18,6 +18,9 @@ Public NotInheritable Class TransformIfThenFrm
     ''' This stays False until Load has finished. That stops TB_ResultVar_LostFocus from rewriting
     ''' Temp_ResultVarName and the headers while the form is still being built.
     ''' </summary>
+    ''' <summary>The leading mark of an active transformation (the same mark as in TransformEditFrm).</summary>
+    Private ReadOnly Tag_New_Transform As String = StringTable2.GetText(175867)
+
     Dim Form_Loaded_First_Time As Boolean
     Dim Recode_Transformation As Boolean
     Dim Trans_Active As Boolean
@@ -49,7 +52,7 @@ Public NotInheritable Class TransformIfThenFrm
     ''' splitter is placed only after the controls are sized.
     ''' </summary>
     Private Sub TransformIfThenFrm_Load(ByVal sender As Object, _
-                                        ByVal e As System.EventArgs)
+                                        ByVal e As System.EventArgs) Handles MyBase.Load
         If ReportSettings.PlatformFlags.AvoidCursorUpdateBug = True Then
             DpiScaler.ResizeAllBasedOnCurrentFormSize(Me, True)
 
@@ -190,7 +193,7 @@ Public NotInheritable Class TransformIfThenFrm
     End Sub
 
 
-    Private Sub Context_Edit_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Context_Edit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Menu_Cut.Click, Menu_Copy.Click, Menu_Paste.Click, Menu_Delete.Click, Menu_Undo.Click, Menu_Redo.Click
 
         ' While a cell is being edited, the commands act on the cell editor's own text. Its undo
         ' is used once and then disabled. The Opening handler re-enables Undo only outside edit
@@ -231,7 +234,7 @@ Public NotInheritable Class TransformIfThenFrm
 
     Private Sub ContextMenu_EditingControlStrip_Opening(ByVal sender As Object, _
                                             ByVal e As _
-                                           System.ComponentModel.CancelEventArgs)
+                                           System.ComponentModel.CancelEventArgs) Handles Context_Edit.Opening
         ' The cell editor has no redo or multi-cell clear, so those items are hidden while
         ' editing.
         If FpSpread1.EditMode Then
@@ -253,7 +256,7 @@ Public NotInheritable Class TransformIfThenFrm
 
 
     Private Sub Btn_RenameResultVar_Click(ByVal sender As Object, _
-                                          ByVal e As System.EventArgs)
+                                          ByVal e As System.EventArgs) Handles Btn_RenameResultVar.Click
         ' The picker opens at the current result variable.
         ResultVariableIndex = ExportHelpers.FindVariableIndex(Temp_ResultVarName)
         Dim result_var = VarSelFrm.PromptForVariable(ResultVariableIndex, _
@@ -281,7 +284,7 @@ Public NotInheritable Class TransformIfThenFrm
         End While
     End Sub
 
-    Private Sub Btn_EditTransInfo_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Btn_EditTransInfo_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Btn_EditTransInfo.Click
         FpSpread1.Focus()
         Dim Active_Col As Integer
         Dim Old_Text, New_Text As String
@@ -311,7 +314,7 @@ Public NotInheritable Class TransformIfThenFrm
         End With
     End Sub
 
-    Private Sub Btn_Clear_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Btn_Clear_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Btn_Clear.Click
         'See if the user really wants to
         Dim result_flag As Boolean
         result_flag = True
@@ -399,7 +402,7 @@ Public NotInheritable Class TransformIfThenFrm
     End Function
 
     Private Sub TB_ResultVar_LostFocus(ByVal sender As System.Object, _
-                                    ByVal e As System.EventArgs)
+                                    ByVal e As System.EventArgs) Handles TB_ResultVar.LostFocus
 
         ' The name is applied and the headers rebuilt only after Load, and only when the trimmed
         ' text actually changed.
@@ -420,7 +423,7 @@ Public NotInheritable Class TransformIfThenFrm
     End Sub
 
     Private Sub TB_ResultVar_DoubleClick(ByVal sender As Object, _
-                                         ByVal e As System.EventArgs)
+                                         ByVal e As System.EventArgs) Handles TB_ResultVar.DoubleClick
         If ((UCase(Trim(TB_ResultVar.Text)) = (UCase(Selected_Variable_Transformed)))) Then
             ' The warning is skipped when focus is moving to Cancel or Clear, so the user can
             ' still leave.
@@ -500,7 +503,7 @@ Public NotInheritable Class TransformIfThenFrm
             .ColumnSplitBoxPolicy = FarPoint.Win.Spread.SplitBoxPolicy.Never
             .RowSplitBoxPolicy = FarPoint.Win.Spread.SplitBoxPolicy.Never
             .SuspendAnimations = True
-            .Skin = Charting.AppContext.ChartFormFactory.GetMainForm().MainSpread().Skin
+            .Skin = Charting.AppContext.ChartFormFactory.GetMainForm().FpSpread1.Skin
         End With
 
         With FpSpread1_Sheet1
@@ -547,13 +550,13 @@ Public NotInheritable Class TransformIfThenFrm
         Dim Var_Values(0) As Object
         Dim currentrow, valuerow As Integer
         Try
-            Dim Main_Rows As Integer = Charting.AppContext.ChartFormFactory.GetMainForm().MainSheet().NonEmptyRowCount
+            Dim Main_Rows As Integer = Charting.AppContext.ChartFormFactory.GetMainForm().DataSheet.NonEmptyRowCount
             Last_Row = ExportHelpers.FindLastFilledRow(Var_Column, Main_Rows)
             ReDim Var_Values(Last_Row)
             Value_Count = Last_Row
             For currentrow = 1 To Last_Row
                 Var_Values(currentrow) = ExportHelpers.GetCellValue( _
-                        Charting.AppContext.ChartFormFactory.GetMainForm().MainSheet(), currentrow, Var_Column)
+                        Charting.AppContext.ChartFormFactory.GetMainForm().DataSheet, currentrow, Var_Column)
             Next currentrow
 
             ' Sorting puts equal values next to each other, so comparing each value with the one
@@ -588,6 +591,26 @@ Public NotInheritable Class TransformIfThenFrm
             FpSpread1_Sheet1.ClearRange(0, 0, FpSpread1_Sheet1.NonEmptyRowCount, 1, True)
             TB_ResultVar.Focus()
         End Try
+    End Sub
+
+    ''' <summary>Puts the parsed condition/value rows (1 to DialogRow_ResultVarName) into the grid's two columns.</summary>
+    Private Sub LoadSpreadsheetValues()
+        Dim currentrow As Integer
+        For currentrow = 1 To DialogRow_ResultVarName
+            If currentrow > FpSpread1_Sheet1.RowCount Then FpSpread1_Sheet1.RowCount += 100
+            ExportHelpers.SetCellValueSafe(FpSpread1_Sheet1, currentrow, 1, Variables(currentrow))
+            ExportHelpers.SetCellValueSafe(FpSpread1_Sheet1, currentrow, 2, Descriptions(currentrow))
+        Next currentrow
+    End Sub
+
+    ''' <summary>The help box starts with the instructions of the mode that SizeControls has just set.</summary>
+    Private Sub LoadHelpTextbox()
+        RichTextBox_Notes.Text = Label_Title.Text & vbCrLf & Label_Spreadsheet.Text
+    End Sub
+
+    ''' <summary>Shows the result variable's name.</summary>
+    Private Sub LoadResultTextBox()
+        TB_ResultVar.Text = Temp_ResultVarName
     End Sub
 
     Private Sub UpdateSpreadsheet_IfThen()
@@ -698,7 +721,7 @@ Public NotInheritable Class TransformIfThenFrm
                      ImportSettings.VariableField.Header2, _
                      VariableIndex, _
                      NewVarInfo)
-            Dim temp_flag = Charting.AppContext.ChartFormFactory.GetMainForm().MainSpread() _
+            Dim temp_flag = Charting.AppContext.ChartFormFactory.GetMainForm().FpSpread1 _
                                        .UndoManager.PerformUndoAction _
                                        (CType(Undo_Trans_Action, _
                                               FarPoint.Win.Spread.UndoRedo.UndoAction))
