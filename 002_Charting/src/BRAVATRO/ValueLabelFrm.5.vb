@@ -9,8 +9,8 @@ Partial Public NotInheritable Class ValueLabelFrm
 	Private Sub ApplyValueLabelInput(ByVal LName As String)
 		Dim Min_, Max_ As String
 		LName = Trim(LName)
-		If FileHelpers.Is_Numeric_Unit(LName) Then
-			FileHelpers.Get_Min_Max(LName, Min_, Max_)
+		If FileHelpers.FileExists(LName) Then
+			FileHelpers.SplitPath(LName, Min_, Max_)
 			ListLabel.Text = StringTable2.GetText(275789) & FormatHelpers.JustFile(Max_, False) & StringTable2.GetText(318739)
 			FilePreviewTextBox.Text = LabelHelpers.Numeric_Unit_Desc(LName, False)
 		Else
@@ -18,7 +18,7 @@ Partial Public NotInheritable Class ValueLabelFrm
 				ListLabel.Text = StringTable2.GetText(317775)
 				FilePreviewTextBox.Text = ""
 			Else
-				FileHelpers.Get_Min_Max(LName, Min_, Max_)
+				FileHelpers.SplitPath(LName, Min_, Max_)
 				ListLabel.Text = StringTable2.GetText(275789) & FormatHelpers.JustFile(Max_, False) & StringTable2.GetText(318739)
 				FilePreviewTextBox.Text = StringTable2.GetText(321820)
 			End If

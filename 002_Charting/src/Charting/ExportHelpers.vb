@@ -113,8 +113,9 @@ Partial Module ExportHelpers
     End Sub
     ''' <summary>
     ''' Loads the file in stages and returns its length as it was at the start. On any failure it
-    ''' returns 0 and sets ErrorOccurred. Specific_Row 1 stops after header and data, and 2 stops
-    ''' after value labels. Any other value runs every stage.
+    ''' returns 0 and sets ErrorOccurred. Specific_Row 1 stops after header and data, 2 stops
+    ''' after value labels, and 3 after the variable information, before any cell is read into the
+    ''' sheet. Any other value runs every stage.
     ''' </summary>
     Private Function RunLoadStages(ByVal f As DataFile, ByRef Header As ImportSettings.ImportHeader, ByRef Data As ImportSettings.SavData, ByRef ValueLabels As ImportSettings.ValueLabelSet, ByRef VarInfo() As ImportSettings.VarInfoType, ByRef ErrorOccurred As Boolean, Optional ByVal Specific_Row As Integer = 0) As Long
 
@@ -183,13 +184,13 @@ Partial Module ExportHelpers
             AppContext.ChartFormFactory.ActiveForm().FpSpread1().SuspendLayout()
             Cursor.Current = Cursors.WaitCursor
 
-            WriteGridCells(f)
-
-            AppContext.ChartFormFactory.ActiveForm().FpSpread1().SuspendLayout()
-
             If Specific_Row = 3 Then
                 Exit Function
             End If
+
+            WriteGridCells(f)
+
+            AppContext.ChartFormFactory.ActiveForm().FpSpread1().SuspendLayout()
 
 
         Catch ex As Exception

@@ -152,13 +152,16 @@ Partial Module LabelHelpers
                 If ValueLabel <> "" Then
                     FileHelpers.SplitPath(ValueLabel, OpFldV1, OpFldV2)
                     ' With an empty first field, the file is looked up in the report layout
-                    ' directory, or in the application directory when that is not set.
+                    ' directory, or in the application directory when that is not set; a name
+                    ' with its folder is read as it stands.
                     If (OpFldV1 = "") Then
                         If (ReportSettings.ReportLayout.Directory <> "") Then
                             FName = ReportSettings.ReportLayout.Directory & StringTable2.GetText(148695) & OpFldV2
                         Else
                             FName = ReportSettings.msAppDir & StringTable2.GetText(148695) & OpFldV2
                         End If
+                    Else
+                        FName = ValueLabel
                     End If
 
                     Dim Delimiter As String, TestVar As String

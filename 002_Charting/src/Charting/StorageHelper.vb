@@ -34,7 +34,7 @@ Partial Module StorageHelper
 
                 Case 1
                     'Variables are in fixed columns.
-                    firstColumn = ExportHelpers.NumberOfDesigns() + 1
+                    firstColumn = ExportHelpers.GetLastDataColumn() + 1
                     'first column for variables.
 
                     If firstColumn > ReportSettings.SortColumnIndex Then
@@ -49,12 +49,12 @@ Partial Module StorageHelper
 
                     'Variables are in the same column as the design vector.
                     column = 0
-                    firstColumn = ParserHelpers.GetColumnNumber(column, variables(storage.DesCol).Values(0))
+                    firstColumn = ParserHelpers.ParseVariable(column, variables(storage.DesCol).Values(0))
 
                     ' When the design column gives no column number, the fixed-column rule of case
                     ' 1 is used.
                     If firstColumn = 0 Then
-                        firstColumn = ExportHelpers.NumberOfDesigns() + 1
+                        firstColumn = ExportHelpers.GetLastDataColumn() + 1
                         If firstColumn > ReportSettings.SortColumnIndex Then
                             Dim answer As MsgBoxResult = MsgBox(StringTable2.GetText(805333))
                             firstColumn = 0
@@ -534,7 +534,7 @@ Partial Module StorageHelper
         Dim startColumn As Integer = 0
 
         ' A zero column means the name gave no column, and no factor is added.
-        varColumn = ParserHelpers.GetColumnNumber(startColumn, variables(nameColumn).Values(0))
+        varColumn = ParserHelpers.ParseVariable(startColumn, variables(nameColumn).Values(0))
         'object column number of variable in Variable Sheet
         If varColumn > 0 Then
             ' factorCount rises before the write, so factors needs room for one more entry than
@@ -557,8 +557,8 @@ Partial Module StorageHelper
             '   read in
             ExportHelpers.ReadValueInfo(valueInfo)
             factors(factorCount).Var.DataType = valueInfo.DataType
-            ' DataType is copied before InitializeFactor runs.
-            InitializeFactor(factors(factorCount))
+            ' DataType is copied before InitFactor runs.
+            ExportHelpers.InitFactor(factors(factorCount))
         End If
 
     End Sub

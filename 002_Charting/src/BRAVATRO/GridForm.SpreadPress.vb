@@ -1,0 +1,28 @@
+Imports Charting
+
+Namespace BRAVATRO
+Partial Public NotInheritable Class GridForm
+
+    ''' <summary>The spread of the pane that has the focus (the one a context menu item acts on).</summary>
+    Private ReadOnly Property SS() As FarPoint.Win.Spread.FpSpread
+        Get
+            Return ActiveSpread()
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' A press on one of the window's spreads, before the spread takes it: its pane becomes the
+    ''' target of the edit commands (the data grid, or the variable information) and it takes the
+    ''' focus.
+    ''' </summary>
+    Private Sub spr_PreviewMouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles FpSpread1.MouseDown, FpSpread2.MouseDown
+        If sender Is FpSpread2 Then
+            ActivePane = ImportSettings.EditTarget.VarInfo
+        Else
+            ActivePane = ImportSettings.EditTarget.Grid
+        End If
+        If e.Button = MouseButtons.Left Then CType(sender, Control).Focus()
+    End Sub
+
+End Class
+End Namespace
