@@ -15,7 +15,7 @@ Partial Public NotInheritable Class PanelFrm
     ''' nothing or explains the licence state and opens registration. It runs on the UI thread and
     ''' pumps messages with DoEvents, so it can be re-entered while a run is being set up.
     ''' </summary>
-    Sub RunProcedure()
+    Private Sub RunProcedure()
         ' Cleared on every call, including the licence-failure path.
         ReportSettings.ClipboardOutFlag = False
         ' MyColor and EmptyColor are never assigned, so both keep the default Color value,
@@ -944,11 +944,6 @@ Partial Public NotInheritable Class PanelFrm
             AppHelpers.PositionForm(1, Me, My.Forms.RegistrationFrm)
             My.Forms.RegistrationFrm.ShowRegistration()
         End If
-    End Sub
-
-    ' The Calculate menu (InitializeMenus joins it) runs the procedure.
-    Private Sub OnCalculateMenuClick(ByVal sender As Object, ByVal e As EventArgs)
-        RunProcedure()
     End Sub
 
 End Class

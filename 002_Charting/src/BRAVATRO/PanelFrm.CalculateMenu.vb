@@ -1,0 +1,17 @@
+Namespace BRAVATRO
+Partial Public NotInheritable Class PanelFrm
+
+    ''' <summary>
+    ''' RunProcedure stands in PanelFrm.5, which comes in with the procedures' classes; until then
+    ''' the call below compiles to nothing, as a procedure id with no case.
+    ''' </summary>
+    Partial Private Sub RunProcedure()
+    End Sub
+
+    ' The Calculate menu (InitializeMenus joins it) runs the procedure.
+    Private Sub OnCalculateMenuClick(ByVal sender As Object, ByVal e As EventArgs)
+        RunProcedure()
+    End Sub
+
+End Class
+End Namespace
