@@ -34,12 +34,12 @@ Partial Module FavoritesModule
 
 		Dim S As String
 
-		' CrossItems(0) is the count, so it becomes the first field. Example: count 2 with items a
+		' FavList(0) is the count, so it becomes the first field. Example: count 2 with items a
 		' and b gives "2", a, b joined by the separator text.
-		S = ReportSettings.CrossItems(0)
+		S = ReportSettings.FavList(0)
 
-		For e = 1 To ReportSettings.CrossItems(0)
-			S = S & StringTable2.GetText(76844) & ReportSettings.CrossItems(e)
+		For e = 1 To ReportSettings.FavList(0)
+			S = S & StringTable2.GetText(76844) & ReportSettings.FavList(e)
 		Next
 
 		DpiScaler.WriteSetting(DpiScaler.ConfigScope.Default2, StringTable2.GetText(496504), StringTable2.GetText(496525), S, True)

@@ -246,7 +246,6 @@ Module ReportSettings
     Public CountGroups As Integer
     Public CountSSFields As Integer
     Public cPasteMark As String = ChrW(&HE003)
-    Public CrossItems() As String
     Public CurrCol() As Integer
     Public CurrentFileName As String
     Public CurrentProjectIndex As Integer
@@ -436,7 +435,7 @@ Module ReportSettings
     Public StandardColors() As System.Drawing.Color
     Public StartupMode As Integer
     Public SummaryDelimiter As String = ChrW(&HE022)
-    Public SummaryOutput As Integer
+    Public SummaryOutput As BRAVATRO.OutputFrm
     Public SuppressColumnTypeCheck As Boolean
     Public SuppressGridChanged As Boolean
     Public SuppressOutput As Boolean
