@@ -54,8 +54,8 @@ Partial Module ConditionChecker
 
         With AppContext.ChartFormFactory.ActiveForm
             Try
-                If ReportSettings.StartupMode = 0 Then
-                    FormulaHelpers.Initialize()
+                If ReportSettings.ParseMode = 0 Then
+                    FormulaHelpers.InitializeTables()
                 End If
                 ' Show the user an hour glass (again)
                 Cursor.Current = Cursors.WaitCursor

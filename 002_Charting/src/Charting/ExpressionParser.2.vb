@@ -81,7 +81,7 @@ Namespace Charting
 					If _errorMessage <> "" Then
 						GoTo Failed
 					End If
-					TokenizeExpression()
+					ClearExtracts()
 					If InStr(DefaultLabel, StringTable2.GetText(520613)) > 0 Or InStr(DefaultLabel, StringTable2.GetText(520618)) > 0 Then
 						_errorMessage = ReportSettings.Messages(528)
 						GoTo Failed

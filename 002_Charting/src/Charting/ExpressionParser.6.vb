@@ -144,7 +144,7 @@ Partial Friend NotInheritable Class ExpressionParser
                     Case 49 : AssignAverageRanks()
                     Case 50 : ConvertRanksToNormalScores()
                     Case 51 : Standardize()
-                    Case 113 : AverageTiedValues()
+                    Case 113 : AssignAverageRanks()
                 End Select
 
                 ' Rows after the last filled result row are written back as missing.
@@ -261,7 +261,7 @@ Partial Friend NotInheritable Class ExpressionParser
     End Sub
 
     Private Sub CompactValidValues()
-        RankUtilities.Double(ExtraValues(1).DataType, FillLevel, TaskQueue)
+        RankUtilities.SortValues(ExtraValues(1).DataType, FillLevel, TaskQueue)
 
         ColorDepth = 0 'Number of valid values in reconstructed variable.
 

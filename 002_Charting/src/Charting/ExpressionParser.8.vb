@@ -4,7 +4,7 @@ Namespace Charting
         Private Sub ParseSelection()
 
             ProfileName = ""
-            Call TrimExpression()
+            Call ClearExtracts()
 
             ' Drops the first seven characters and then the final one, so BackupPath must hold at
             ' least eight characters. A shorter value gives Right or Left a negative length, which

@@ -291,7 +291,7 @@ Namespace Charting
             For i = 1 To ThrottleLimit
                 DefaultLabel = Replace(DefaultLabel, StringTable2.GetText(175864) & Format(i, StringTable2.GetText(505297)), FormatHelpers.FormatLiteral(KeyNames(i), False))
             Next i
-            EvaluateExpression(ScanOffset, DefaultLabel, _errorMessage)
+            ExtractValues(ScanOffset, DefaultLabel, _errorMessage)
             If Len(_errorMessage) > 0 Then
                 Exit Sub
             End If

@@ -186,7 +186,7 @@ Namespace Charting
         ''' change its elements in place.
         ''' </summary>
         Friend SortedOffsets() As Integer
-        Private Weights() As Double
+        Private Weights() As Object
         Private CachedItem As Object
         Private CachedEntry As Object
         Private ActiveHandle As Object

@@ -135,8 +135,8 @@ Friend NotInheritable Class ReplaceUndoAction
 
     Private Sub Redo()
 
-        If ReportSettings.ColumnCount = 0 Then
-            FormulaHelpers.CreateColumnProfiles()
+        If Tolerances.NumFunctions = 0 Then
+            FormulaHelpers.LoadFunctions()
         End If
 
         Dim changed As Boolean

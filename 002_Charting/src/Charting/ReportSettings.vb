@@ -181,7 +181,7 @@ Module ReportSettings
 
     ''' <summary>An operator of the formula language.</summary>
     Public Structure SymbolEntry
-        Public Code As Integer
+        Public Code As String
         Public Name As String
         Public Priority As Integer
     End Structure

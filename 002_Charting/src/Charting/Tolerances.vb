@@ -26,7 +26,7 @@ Module Tolerances
 
     ''' <summary>An operator or function of the formula language: its code, name and precedence.</summary>
     Public Structure FunctionEntry
-        Public Code As Integer
+        Public Code As String
         Public Name As String
         Public Precedence As Integer
     End Structure

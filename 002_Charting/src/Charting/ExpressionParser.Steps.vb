@@ -1,0 +1,50 @@
+Namespace Charting
+Partial Friend NotInheritable Class ExpressionParser
+
+    ''' <summary>
+    ''' Sets the variables the formula writes (SecondaryValues(1..AlignmentBytes)): the formula's
+    ''' own column, ScanOffset. Every form that writes rows reads its target from there.
+    ''' </summary>
+    Private Sub ClearExtracts()
+        AlignmentBytes = 1
+        ReDim SecondaryValues(AlignmentBytes)
+        SecondaryValues(1).VarNo = ScanOffset
+    End Sub
+
+    ''' <summary>
+    ''' Adds a quoted text as one token: its delimiter and the three-digit number under which
+    ''' SplitArgumentList keeps the text in KeyNames, e.g. the delimiter and 002 for the second.
+    ''' </summary>
+    Private Sub ReadQuotedText()
+        ReserveCount = ReserveCount + 1
+        ColumnNames(ReserveCount) = Mid(DefaultLabel, Revision, 4)
+        Revision = Revision + 4
+    End Sub
+
+    ''' <summary>
+    ''' The forms that rebuild the whole column from every row: the prefix of the formula picks
+    ''' the series or the block form and its variant (GroupIndex). The longer prefixes are tried
+    ''' first; any other text goes to the first series form, which reports it.
+    ''' </summary>
+    Private Sub ProcessAllRows()
+        If InStr(DefaultLabel, StringTable2.GetText(520949)) = 1 Then
+            GroupIndex = 2 : ParseExtendedHeader()
+        ElseIf InStr(DefaultLabel, StringTable2.GetText(520623)) = 1 Then
+            GroupIndex = 1 : ParseExtendedHeader()
+        ElseIf InStr(DefaultLabel, StringTable2.GetText(521507)) = 1 Then
+            GroupIndex = 2 : ParseSeriesHeader()
+        Else
+            GroupIndex = 1 : ParseSeriesHeader()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Applies the operator or function token MimeType to the value stack ItemQueue (next free
+    ''' slot StreamPosition), as FormulaHelpers.EvaluateFunction does for the filter statements.
+    ''' </summary>
+    Private Sub EvaluateFunction()
+        FormulaHelpers.EvaluateFunction(ZoomLevel, CachedItem, CachedEntry, ActiveHandle, LastResult, LinkCount, ReserveCount, TagNames, ItemQueue, StreamPosition, MimeType, _errorMessage, Weights, ThrottleOffset)
+    End Sub
+
+End Class
+End Namespace
