@@ -118,9 +118,9 @@ Partial Module ReportPrinter
             If SavedColumn <> 0 Then
                 Dim gridForm As BRAVATRO.GridForm
                 gridForm = AppContext.ChartFormFactory.ActiveForm()
-                If gridForm.Context.ShowStatement And gridForm.Context.HasStatement Then
+                If gridForm.Context.StatementActive And gridForm.Context.HasStatement Then
                     If printed = 0 Then Commit(report)
-                    WriteCell("Statement Notebook: ", 0, gridForm.Context.Notebook.Statement, 0, report)
+                    WriteCell("Statement Notebook: ", 0, gridForm.Context.FilterStatement.Statement, 0, report)
                     printed = 1
                 End If
             End If

@@ -396,11 +396,11 @@ Partial Module ReportWriter3
         Dim maxCount As Integer = (score.NumBins + 4) * score.NumSteps
 
         ' These are reset on every call, so no value from an earlier run carries in.
-        score.T.Spread = 0.0#
+        score.T.Measure01 = 0
         score.TType = 0
         score.NFlag = 0
 
-        TableUtil.Prepare(score.T)
+        TableUtil.FullSort(score.T)
 
         Dim minProb As Double
         Dim bestProb As Double
@@ -413,7 +413,7 @@ Partial Module ReportWriter3
         Dim side As Integer = 0
 
         rangeB = -0.9999999999
-        rangeA = score.T.P1 - score.T.P2
+        rangeA = score.T.Measure18 - score.T.Measure19
 
 
         ' The point estimate is the observed difference, set before any search.
@@ -566,7 +566,7 @@ Partial Module ReportWriter3
             Select Case pass
                 Case 1
                     score.CI.Lower = bound
-                    rangeB = score.T.P1 - score.T.P2
+                    rangeB = score.T.Measure18 - score.T.Measure19
                     rangeA = 0.9999999999
                     side = 1
                     pass = 2

@@ -21,7 +21,7 @@ Partial Module ReportWriter3
         Dim Iterations As Integer = (RENLEVO_Beta.NumBins + 4) * RENLEVO_Beta.NumSteps
 
         'set delta.t (trinomial spacing)
-        RENLEVO_Beta.T.DeltaT = 0
+        RENLEVO_Beta.T.Measure01 = 0
 
         'set ttype for call to spacing
         RENLEVO_Beta.TType = 1
@@ -30,7 +30,7 @@ Partial Module ReportWriter3
         RENLEVO_Beta.NFlag = 0
 
         'compute the spacing for the best t
-        TableUtil.ComputeSpacing(RENLEVO_Beta.T)
+        TableUtil.FullSort(RENLEVO_Beta.T)
 
         Dim MaxAlpha As Double
         Dim MaxR As Double
@@ -50,16 +50,16 @@ Partial Module ReportWriter3
 
         ' With no successes in either group there is nothing to search, so the fixed sentinel
         ' values are returned.
-        If RENLEVO_Beta.T.Successes1 = 0 And RENLEVO_Beta.T.Successes2 = 0 Then
+        If RENLEVO_Beta.T.Measure21 = 0 And RENLEVO_Beta.T.Measure23 = 0 Then
             RENLEVO_Beta.CI.Value = 9.8888E+300
             RENLEVO_Beta.CI.Lower = 0
             RENLEVO_Beta.CI.Upper = 9.876E+300
             Exit Sub
         End If
 
-        ' With Successes1 = 0 the estimate and lower limit are 0, so only the upper limit is
+        ' With no successes in group 1 (Measure21 = 0) the estimate and lower limit are 0, so only the upper limit is
         ' searched, scanning downward.
-        If RENLEVO_Beta.T.Successes1 = 0 Then
+        If RENLEVO_Beta.T.Measure21 = 0 Then
             RENLEVO_Beta.CI.Value = 0
             RENLEVO_Beta.CI.Lower = 0
             X1 = 0
@@ -74,9 +74,9 @@ BBLab2:
 
         End If
 
-        ' With Successes2 = 0 the estimate and upper limit use the sentinel, so only the lower
+        ' With no successes in group 2 (Measure23 = 0) the estimate and upper limit use the sentinel, so only the lower
         ' limit is searched.
-        If RENLEVO_Beta.T.Successes2 = 0 Then
+        If RENLEVO_Beta.T.Measure23 = 0 Then
             RENLEVO_Beta.CI.Value = 9.876E+300
             RENLEVO_Beta.CI.Upper = 9.876E+300
             S = 0
@@ -95,8 +95,8 @@ BBLab3:
 
         ' The guard avoids dividing by zero. The estimate also becomes the end of the lower-limit
         ' window.
-        If RENLEVO_Beta.T.P2 > 0 Then
-            RENLEVO_Beta.CI.Value = RENLEVO_Beta.T.P1 / RENLEVO_Beta.T.P2
+        If RENLEVO_Beta.T.Measure19 > 0 Then
+            RENLEVO_Beta.CI.Value = RENLEVO_Beta.T.Measure18 / RENLEVO_Beta.T.Measure19
         Else
             RENLEVO_Beta.CI.Value = 1.0#
         End If
@@ -650,7 +650,7 @@ ParabolicInterpolationSuccess:
                 Grid.UpperLimit = MathHelper.MinValue(0.9999999999, 1.0# / RENLEVO_Beta.OddsRatio)
         End Select
 
-        TableUtil.ComputeSpacing(RENLEVO_Beta.T)
+        TableUtil.FullSort(RENLEVO_Beta.T)
 
         Dim Prefix As String
         Dim BestParam As Double

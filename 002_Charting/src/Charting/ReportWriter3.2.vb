@@ -98,7 +98,7 @@ Partial Module ReportWriter3
                 ' With both counts zero, the ratio estimate is still shown, but its lower and
                 ' upper limits are replaced by the sentinel. VB And evaluates both comparisons,
                 ' which is harmless here because they have no side effects.
-                If Pass.Table.Count1 = 0 And Pass.Table.Count2 = 0 Then
+                If Pass.Table.Measure21 = 0 And Pass.Table.Measure23 = 0 Then
                     ConLim.Value = Pass.Summary.RiskRatio
                     ' -1.7E+308 is the value this routine puts in place of a number that cannot be
                     ' formed from the inputs. Every branch below uses the same constant, so
