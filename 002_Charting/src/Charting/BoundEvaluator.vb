@@ -18,7 +18,8 @@ Namespace Charting
         ''' inside the bracket. Selectors: 3 difference (Farrington-Manning score), 103 difference
         ''' (Miettinen-Nurminen score), 19 ratio (Farrington-Manning), 119 ratio
         ''' (Miettinen-Nurminen), 6 and 8 ratio (Koopman's chi-square score against z²), 20 odds
-        ''' ratio (exact conditional), 120 odds ratio (exact conditional, mid-P). Other selectors
+        ''' ratio (exact conditional), 120 odds ratio (exact conditional, mid-P), 12 the z at which
+        ''' the limit of method args(7) (lower when args(6) is 1) meets args(5). Other selectors
         ''' give -1.7E+308.
         ''' </summary>
         Public Function SolveRoot(ByVal selector As Integer, ByVal mode As Integer, ByVal low As Double, ByVal high As Double, ByVal tolerance As Double, ByVal args() As Double, ByVal maxIter As Integer) As Double
@@ -45,7 +46,7 @@ Namespace Charting
             Return (low + high) / 2
         End Function
 
-        Private Function Discrepancy(ByVal selector As Integer, ByVal value As Double, ByVal args() As Double) As Double
+        Friend Function Discrepancy(ByVal selector As Integer, ByVal value As Double, ByVal args() As Double) As Double
             Dim x1 As Double = args(1), n1 As Double = args(1) + args(2)
             Dim x2 As Double = args(3), n2 As Double = args(3) + args(4)
             Dim target As Double = args(5)
@@ -58,13 +59,21 @@ Namespace Charting
                     Return RatioChiSquare(x1, n1, x2, n2, value) - target
                 Case 20, 120
                     Return ExactOddsTail(x1, n1, x2, n2, value, target, selector = 120)
+                Case 12
+                    ' value is a z: the limit of method args(7) at that z (lower when args(6) is 1)
+                    ' minus the bound args(5).
+                    Dim limits As EquivalenceTests.ConLimType
+                    EffectEstimator.ComputeLimits(CInt(args(7)), args(1), args(2), args(3), args(4), value, limits)
+                    Dim limit As Double = If(args(6) = 1, limits.Lower, limits.Upper)
+                    If limit = Missing Then Return Double.NaN
+                    Return limit - target
                 Case Else
                     Return Double.NaN
             End Select
         End Function
 
         ''' <summary>(p1 - p2 - delta) / SE under the restricted estimates for p1 - p2 = delta.</summary>
-        Private Function DifferenceScore(ByVal x1 As Double, ByVal n1 As Double, ByVal x2 As Double, ByVal n2 As Double, ByVal delta As Double, ByVal unbiased As Boolean) As Double
+        Friend Function DifferenceScore(ByVal x1 As Double, ByVal n1 As Double, ByVal x2 As Double, ByVal n2 As Double, ByVal delta As Double, ByVal unbiased As Boolean) As Double
             Dim total As Double = n1 + n2
             ' Restricted maximum likelihood estimate of p2 (Miettinen and Nurminen's cubic)
             Dim l3 As Double = total
@@ -101,7 +110,7 @@ Namespace Charting
         End Sub
 
         ''' <summary>(p1 - phi · p2) / SE under the restricted estimates for p1 / p2 = phi.</summary>
-        Private Function RatioScore(ByVal x1 As Double, ByVal n1 As Double, ByVal x2 As Double, ByVal n2 As Double, ByVal phi As Double, ByVal unbiased As Boolean) As Double
+        Friend Function RatioScore(ByVal x1 As Double, ByVal n1 As Double, ByVal x2 As Double, ByVal n2 As Double, ByVal phi As Double, ByVal unbiased As Boolean) As Double
             Dim p1, p2 As Double
             RatioEstimates(x1, n1, x2, n2, phi, p1, p2)
             Dim variance As Double = p1 * (1 - p1) / n1 + phi * phi * p2 * (1 - p2) / n2

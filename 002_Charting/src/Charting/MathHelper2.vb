@@ -183,6 +183,14 @@ Namespace Charting
 
 #Region "Normal distribution"
 
+        ''' <summary>
+        ''' The one-sided p-value of a z found where a confidence limit meets the test's bound:
+        ''' the upper tail 1 - Φ(z) (z 1.645 gives 0.05).
+        ''' </summary>
+        Public Function CNpValue_Auto(ByVal z As Double) As Double
+            Return NormalCdf(-z)
+        End Function
+
         ''' <summary>Standard normal lower tail Φ(z).</summary>
         Public Function NormalCdf(ByVal z As Double) As Double
             If z = -1.7E+308 Then Return 0

@@ -72,7 +72,7 @@ Partial Friend Module ReportWriter3
 
         SearchArg1 = 12
         SearchArg2 = 0
-        Answer = TableUtil.CNBinarySearch(SearchArg1, SearchArg2, LimitLower, Mean, Small, Z, Iterations)
+        Answer = BoundEvaluator.SolveRoot(SearchArg1, SearchArg2, LimitLower, Mean, Small, Z, Iterations)
 
         '*****END LOWER TEST HERE*****
 
@@ -91,7 +91,7 @@ Partial Friend Module ReportWriter3
         TableUtil.CNSearchRange(SearchArg2, Min, Max, StepValue, LimitLower, Mean, Z, Iterations)
         SearchArg2 = 12
         SearchArg1 = 0
-        CN2 = TableUtil.CNBinarySearch(SearchArg2, SearchArg1, LimitLower, Mean, Small, Z, Iterations)
+        CN2 = BoundEvaluator.SolveRoot(SearchArg2, SearchArg1, LimitLower, Mean, Small, Z, Iterations)
 
         '*****UPPER LIMIT TEST ENDED HERE*****
 

@@ -3,7 +3,7 @@ Option Explicit On
 
 Namespace Charting
     ''' <summary>Score-method computations for two proportions and their helpers.</summary>
-    Module ScoreEvaluator
+    Partial Module ScoreEvaluator
 
         ''' <summary>
         ''' Real roots of a x² + b x + c = 0, smaller first. A slot with no root holds -1.7E+308:
