@@ -19,7 +19,9 @@ Namespace Charting
         ''' (Miettinen-Nurminen score), 19 ratio (Farrington-Manning), 119 ratio
         ''' (Miettinen-Nurminen), 6 and 8 ratio (Koopman's chi-square score against z²), 20 odds
         ''' ratio (exact conditional), 120 odds ratio (exact conditional, mid-P), 12 the z at which
-        ''' the limit of method args(7) (lower when args(6) is 1) meets args(5). Other selectors
+        ''' the limit of method args(7) (lower when args(6) is 1) meets args(5), 17 and 18 the
+        ''' difference where the score test's two- or one-sided p-value meets alpha (args laid out as
+        ''' HypothesisTests.ComputeConfidenceLimits does). Other selectors
         ''' give -1.7E+308.
         ''' </summary>
         Public Function SolveRoot(ByVal selector As Integer, ByVal mode As Integer, ByVal low As Double, ByVal high As Double, ByVal tolerance As Double, ByVal args() As Double, ByVal maxIter As Integer) As Double
@@ -59,6 +61,18 @@ Namespace Charting
                     Return RatioChiSquare(x1, n1, x2, n2, value) - target
                 Case 20, 120
                     Return ExactOddsTail(x1, n1, x2, n2, value, target, selector = 120)
+                Case 17, 18
+                    ' HypothesisTests' layout {0, x1, x2, failures 1, failures 2, zero method,
+                    ' zero value, alpha}: the score test's p-value of the difference at value
+                    ' (two-sided for 17, one-sided for 18) minus alpha. A zero method other than 0
+                    ' adds the zero value to every cell when one of them is 0.
+                    Dim c1 As Double = args(1), c2 As Double = args(3), c3 As Double = args(2), c4 As Double = args(4)
+                    If args(5) <> 0 AndAlso (c1 = 0 OrElse c2 = 0 OrElse c3 = 0 OrElse c4 = 0) Then
+                        c1 += args(6) : c2 += args(6) : c3 += args(6) : c4 += args(6)
+                    End If
+                    Dim z As Double = DifferenceScore(c1, c1 + c2, c3, c3 + c4, value, False)
+                    Dim tail As Double = 1 - MathHelper2.NormalCdf(Math.Abs(z))
+                    Return If(selector = 17, 2 * tail, tail) - args(7)
                 Case 12
                     ' value is a z: the limit of method args(7) at that z (lower when args(6) is 1)
                     ' minus the bound args(5).

@@ -1123,11 +1123,11 @@ Namespace Charting
                 ' Determine the lower limit
                 Lo = -0.9999999999
                 Hi = Score.CI.Value - 1.0E-10
-                Score.CI.Lower = TableUtil.RepositoryRootFinder(17, 0, Lo, Hi, AccDig, Params, MaxIter)
+                Score.CI.Lower = BoundEvaluator.SolveRoot(17, 0, Lo, Hi, AccDig, Params, MaxIter)
                 ' Determine the upper limit
                 Lo = Score.CI.Value + 1.0E-10
                 Hi = 0.9999999999
-                Score.CI.Upper = TableUtil.RepositoryRootFinder(17, 0, Lo, Hi, AccDig, Params, MaxIter)
+                Score.CI.Upper = BoundEvaluator.SolveRoot(17, 0, Lo, Hi, AccDig, Params, MaxIter)
             ElseIf (Score.T.Measure21 = 0.0#) Then
                 If (Score.T.Measure23 = 0.0#) Then
                     Score.CI.Lower = 0.0#
@@ -1142,13 +1142,13 @@ Namespace Charting
                     ' only the upper limit is searched.
                     Lo = Score.CI.Value + 1.0E-10
                     Hi = Score.CI.Upper
-                    Score.CI.Upper = TableUtil.RepositoryRootFinder(18, 0, Lo, Hi, AccDig, Params, MaxIter)
+                    Score.CI.Upper = BoundEvaluator.SolveRoot(18, 0, Lo, Hi, AccDig, Params, MaxIter)
                 End If
             ElseIf (Score.T.Measure23 = 0.0#) Then
                 ' Find lower limit only
                 Lo = Score.CI.Lower
                 Hi = Score.CI.Value - 1.0E-10
-                Score.CI.Lower = TableUtil.RepositoryRootFinder(18, 0, Lo, Hi, AccDig, Params, MaxIter)
+                Score.CI.Lower = BoundEvaluator.SolveRoot(18, 0, Lo, Hi, AccDig, Params, MaxIter)
                 ' With Measure23 = 0 only the lower limit is searched. The estimate and upper
                 ' limit are then set to the marker.
                 Score.CI.Value = 9.876E+300
@@ -1156,10 +1156,10 @@ Namespace Charting
             Else
                 Lo = Score.CI.Lower
                 Hi = Score.CI.Value - 1.0E-10
-                Score.CI.Lower = TableUtil.RepositoryRootFinder(18, 0, Lo, Hi, AccDig, Params, MaxIter)
+                Score.CI.Lower = BoundEvaluator.SolveRoot(18, 0, Lo, Hi, AccDig, Params, MaxIter)
                 Lo = Score.CI.Value + 1.0E-10
                 Hi = Score.CI.Upper
-                Score.CI.Upper = TableUtil.RepositoryRootFinder(18, 0, Lo, Hi, AccDig, Params, MaxIter)
+                Score.CI.Upper = BoundEvaluator.SolveRoot(18, 0, Lo, Hi, AccDig, Params, MaxIter)
             End If
         End Sub
 

@@ -4,7 +4,7 @@ Partial Module Statistics
     ''' <summary>
     ''' The settings and results of one proportion or table procedure: the panel fills it, the computations read and write it and the report writers print from it.
     ''' </summary>
-    Public Structure AnalysisInput
+    Partial Public Structure AnalysisInput
         Public A1 As Double
         Public A2 As Double
         Public Alpha As Double
@@ -440,8 +440,6 @@ Partial Module Statistics
         Public HeartStats As HeartStatsType
         Public HeartStdDev As HeartStdDevType
         Public HieAbsd As Double
-        ' Read as StatisticalRecords.HypoType by the callers; Object until StatisticalRecords.vb is in the build.
-        Public Hypotheses() As Object
         Public HypothesisCount As Integer
         Public HypothesizedValue As Double
         Public HypSign As Integer
