@@ -8,7 +8,7 @@ Namespace Charting
     ''' failures 2, target, 0}; the limit is the parameter where the selector's statistic equals
     ''' the target (+|z| gives the lower limit, -|z| the upper; selectors 6 and 8 take z²).
     ''' </summary>
-    Module BoundEvaluator
+    Partial Module BoundEvaluator
 
         Private Const Missing As Double = -1.7E+308
 

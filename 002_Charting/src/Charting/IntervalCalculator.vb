@@ -3,7 +3,7 @@ Option Explicit On
 
 Namespace Charting
     ''' <summary>Standard errors and intervals for the cell means of a two-period crossover layout.</summary>
-    Module IntervalCalculator
+    Partial Module IntervalCalculator
 
         ''' <summary>
         ''' For two cells of n1 and n2 values with standard deviations sd1 and sd2: pooledSD is

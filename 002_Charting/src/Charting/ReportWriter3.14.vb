@@ -260,8 +260,8 @@ Partial Module ReportWriter3
         Call IntervalCalculator.Get_SC0_Cells(Data.sc_a.Cells)
 
         ' The hypothesis values come from SC0, so Get_SC0_Cells must run first.
-        Data.sc_a.SC_2.HypoValue = Data.sc_a.SC0.Cell1
-        Data.sc_a.SC_4.HypoValue = Data.sc_a.SC0.Cell1
+        Data.sc_a.SC_2.HypoValue = Data.sc_a.Cells.SC0.Cell1
+        Data.sc_a.SC_4.HypoValue = Data.sc_a.Cells.SC0.Cell1
         Call IntervalCalculator.Get_Std_Chi2(Data.sc_a.SC_1, Data.sc_a.Cells, Data.sc_a.SC_2, Data.sc_a.SC_4)
         ' Only b and b+c are passed, so this interval uses the off-diagonal cells alone.
         Call MathKernels.Get_Exact_CI(0, Data.sc_a.Cells.SuppliedValue2, Data.sc_a.Cells.SuppliedValue2 + Data.sc_a.Cells.SuppliedValue3, Data.sc_a.ConfLevel, P, Data.sc_a.ExactCI)

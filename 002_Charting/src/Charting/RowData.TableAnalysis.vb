@@ -5,7 +5,7 @@ Namespace Charting
         ''' phi, the proportions of the rows and the exact (Fisher) tail probabilities.
         ''' ErrorCode 1 marks an empty margin.
         ''' </summary>
-        Public Structure TableAnalysis
+        Partial Public Structure TableAnalysis
             Dim Cell11 As Double
             Dim Cell12 As Double
             Dim Cell21 As Double
