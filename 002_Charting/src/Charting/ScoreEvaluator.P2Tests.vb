@@ -24,7 +24,7 @@ Namespace Charting
         ''' <summary>
         ''' The score statistic of the odds ratio against OddsRatio in DY: the first cell less its
         ''' expectation under the restricted estimates (same total of successes, odds ratio
-        ''' OddsRatio), over its standard error. Cells 10/20 and 5/20 against 1 give 1.74.
+        ''' OddsRatio), over its standard error. Cells 10/20 and 5/20 against 1 give 1.63.
         ''' </summary>
         Public Sub P2TestOR(ByRef score As StatTypes.P2ScoreType)
             If score.T.Measure01 = 0 Then TableUtil.FullSort(score.T)
