@@ -22,7 +22,7 @@ Partial Module RegressionModule
                 ab.FileOut(ab.NumberOfLevels) = StringTable2.GetText(1021024)
                 FormatHelpers.AppendSuffix(Initials(1), StringTable2.GetText(313260))
                 .NumberOfFiles = LineParser.GetColumnCount(Initials(1), StringTable2.GetText(175664), .FilePattern)
-                RulerReport2.GenerateLabels(1, .NumberOfFiles, .FilePattern)
+                RulerReport2.SortString(1, .NumberOfFiles, .FilePattern)
             End With
             SpotProcessing.ResolveSpotMapping(Vars(0), ab)
             ' Every place resolved for the title is tagged with the current level. Files left at

@@ -250,5 +250,21 @@ Module RulerReport2
         Next
     End Sub
 
+    ''' <summary>
+    ''' Sorts values(1..n) in place in the order RankUtilities.OrderMixedStrings gives with the
+    ''' same order argument (blanks, then numbers by value, then text), so that the list can be
+    ''' merged with another list ordered that way.
+    ''' </summary>
+    Public Sub SortString(ByVal order As Integer, ByVal n As Integer, ByRef values() As String)
+        Dim index() As Integer = Nothing
+        RankUtilities.OrderMixedStrings(order, n, values, index)
+        Dim sorted(UBound(values)) As String
+        sorted(0) = values(0)
+        For i As Integer = 1 To n
+            sorted(i) = values(index(i))
+        Next i
+        values = sorted
+    End Sub
+
 End Module
 End Namespace
