@@ -373,7 +373,7 @@ Partial Module BootstrapModule
                 End With
             End If
 
-            PlotScatterPlot(SP, XY, FmName)
+            AxisRangeCalculator.DrawScatterMatrix(SP, XY, FmName)
 
         End If
 
