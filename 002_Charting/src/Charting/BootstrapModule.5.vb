@@ -137,7 +137,7 @@ Partial Module BootstrapModule
                 ' PAR is 1-based per group and accumulates weighted sums for the simple fit and
                 ' the mean lines.
                 ReDim PAR(e.PlotData.NumGroups)
-                Counter.Count = 0
+                Counter.N = 0
 
                 '=================================================================
                 '   Determine Whether or Not there are Lines to be Plotted
@@ -161,22 +161,22 @@ Partial Module BootstrapModule
                 For Group = 1 To e.PlotData.NumGroups
                     With PAR(Group)
                         If (e.NoIntFlag = 0) Then
-                            .NoInt = e.NoIntercept
+                            .ModelType = e.NoIntercept
                         Else
-                            .NoInt = e.InputNoIntercept
+                            .ModelType = e.InputNoIntercept
                         End If
                         .SumFreq = 0.0#
-                        .weightSum = 0.0#
-                        .RowCount = 0
+                        .SumWeights = 0.0#
+                        .Count = 0
                         .SumX = 0.0#
                         .SumY = 0.0#
                         .SumXW = 0.0#
                         .SumYW = 0.0#
                         .SumXY = 0.0#
-                        .SumXX = 0.0#
-                        .SumYY = 0.0#
+                        .SumX2 = 0.0#
+                        .SumY2 = 0.0#
                         .OutOfRangeError = False
-                        .FillFlag = FILLFLAG
+                        .Active = FILLFLAG
                     End With
                 Next
 
@@ -326,7 +326,7 @@ Partial Module BootstrapModule
                         NumValid = NumValid + 1
                         SumFreq = SumFreq + Amount
                         SumWFreq = SumWFreq + Amount * Weight
-                        Counter.Count = NumValid
+                        Counter.N = NumValid
 
                         With PlotArray(NumValid)
                             .X = X
@@ -381,19 +381,19 @@ Partial Module BootstrapModule
                                 End With
 
                                 ' Every sum is weighted by frequency times weight. Only points
-                                ' with both scaled values present take part, so RowCount can be
+                                ' with both scaled values present take part, so Count can be
                                 ' lower than the group's raw row count.
                                 With PAR(.Group)
-                                    .RowCount = .RowCount + 1
+                                    .Count = .Count + 1
                                     .SumFreq = .SumFreq + Amount
-                                    .weightSum = .weightSum + TWwF
+                                    .SumWeights = .SumWeights + TWwF
                                     .SumX = .SumX + XScaled * TWwF
                                     .SumY = .SumY + YScaled * TWwF
                                     .SumXW = .SumXW + XScaled * TWwF
                                     .SumYW = .SumYW + YScaled * TWwF
                                     .SumXY = .SumXY + (XScaled * YScaled) * TWwF
-                                    .SumXX = .SumXX + (XScaled * XScaled) * TWwF
-                                    .SumYY = .SumYY + (YScaled * YScaled) * TWwF
+                                    .SumX2 = .SumX2 + (XScaled * XScaled) * TWwF
+                                    .SumY2 = .SumY2 + (YScaled * YScaled) * TWwF
                                 End With
                             End If
 
@@ -594,7 +594,7 @@ Partial Module BootstrapModule
                                 ' A group needs at least two contributing points for its slope and
                                 ' intercept. Groups with fewer keep a count of 0, so they draw no
                                 ' residual segments.
-                                If (PAR(I).RowCount >= 2) Then
+                                If (PAR(I).Count >= 2) Then
                                     With RL.Series(e.ResidLine.ID).Groups(I)
                                         .validRowsCount = RL.Series(0).Groups(I).validRowsCount
                                         ReDim .predictedSums(.validRowsCount)
@@ -1496,7 +1496,7 @@ Partial Module BootstrapModule
                                     If (e.GroupCount(GroupNum) > 0) Then
                                         ' Mean lines read PAR, so a group needs at least one
                                         ' contributing point.
-                                        If (PAR(GroupNum).RowCount > 0) Then
+                                        If (PAR(GroupNum).Count > 0) Then
                                             Call LineRenderer.DrawReferenceLine(0, GroupNum, PAR(GroupNum), e.MeanLineVert, e.Meta, e.Axis(2), e.Symbols, gr)
                                         End If
                                     End If
@@ -1507,7 +1507,7 @@ Partial Module BootstrapModule
                             If (e.MeanLineHort.Active <> 0) Then
                                 For GroupNum = 1 To e.PlotData.NumGroups
                                     If (e.GroupCount(GroupNum) > 0) Then
-                                        If (PAR(GroupNum).RowCount > 0) Then
+                                        If (PAR(GroupNum).Count > 0) Then
                                             Call LineRenderer.DrawReferenceLine(1, GroupNum, PAR(GroupNum), e.MeanLineHort, e.Meta, e.Axis(0), e.Symbols, gr)
                                         End If
                                     End If

@@ -67,6 +67,13 @@ Partial Module ChartStructures
         Public InterceptRobustQ As Double
         Public DemingSlope As Double
         Public DemingIntercept As Double
+        ' The scatter plot's running sums beside the ones above: the frequency total (the count of
+        ' points repeated by frequency), the weighted X and Y totals, and whether a value fell
+        ' outside its axis.
+        Public SumFreq As Double
+        Public SumXW As Double
+        Public SumYW As Double
+        Public OutOfRangeError As Boolean
     End Structure
 
     ''' <summary>The points of one bin used by the geometric trend-line modes.</summary>
