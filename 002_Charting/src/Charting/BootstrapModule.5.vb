@@ -1107,12 +1107,12 @@ Partial Module BootstrapModule
                 If (e.PlotData.ShowBackgroundFill <> 0) Then
                     ' The background covers the whole metafile, from 0 to RightEdge across and
                     ' from 0 to Bottom down.
-                    Call LineRenderer.FillRectangle(e.PlotData.BackgroundTransparency, e.PlotData.BackgroundFill, 0, e.Meta.RightEdge, 0, e.Meta.Bottom, gr)
+                    Call LineRenderer.FillLegendArea(e.PlotData.BackgroundTransparency, e.PlotData.BackgroundFill, 0, e.Meta.RightEdge, 0, e.Meta.Bottom, gr)
                 End If
 
                 '   Draw Background Frame
                 If (e.PlotData.ShowBackgroundFrame <> 0) Then
-                    Call LineRenderer.DrawFrame(e.PlotData.BackgroundFrame, 0, e.Meta.RightEdge, 0, e.Meta.Bottom, gr)
+                    Call LineRenderer.DrawLegendFrame(e.PlotData.BackgroundFrame, 0, e.Meta.RightEdge, 0, e.Meta.Bottom, gr)
                 End If
 
                 '------------------------------------------
@@ -1130,7 +1130,7 @@ Partial Module BootstrapModule
                 BottomEdge = e.Meta.AxisLoc(3) + e.Meta.iExtend(2)
 
                 If (e.PlotData.ShowInteriorFill <> 0) Then
-                    Call LineRenderer.FillRectangle(e.PlotData.InteriorTransparency, e.PlotData.InteriorFill, LeftEdge, RightEdge, TopEdge, BottomEdge, gr)
+                    Call LineRenderer.FillLegendArea(e.PlotData.InteriorTransparency, e.PlotData.InteriorFill, LeftEdge, RightEdge, TopEdge, BottomEdge, gr)
                 End If
 
                 '------------------------------------------
