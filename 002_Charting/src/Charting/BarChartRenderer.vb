@@ -365,7 +365,7 @@ Partial Module BarChartRenderer
 
                 LineRenderer.MeasureAxisText(BarC.Axis(BarC.Meta.HiGrp), g, 0.0)
 
-                AxisRangeCalculator.SetupExtraLines(BarC.NumExtraLines, BarC.ExtraLines, BarC.ExtraLineAddEnds, BarC.GridLine1(0), BarC.GridLine2(0), BarC.GridLine1(1), BarC.GridLine2(1))
+                AxisRangeCalculator.InitExtraLines(BarC.NumExtraLines, BarC.ExtraLines, BarC.ExtraLineAddEnds, BarC.GridLine1(0), BarC.GridLine2(0), BarC.GridLine1(1), BarC.GridLine2(1))
 
                 'Set up legend
                 If BarC.NumFactors = 1 Then

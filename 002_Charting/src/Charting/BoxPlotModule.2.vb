@@ -463,7 +463,7 @@ Namespace Charting
                     LineRenderer.GetTwoAxesLoc(e.Axis(e.Meta.LoGrp), ghPlot, 0.0)
                     LineRenderer.GetTwoAxesLoc(e.Axis(e.Meta.HiGrp), ghPlot, 0.0)
 
-                    AxisRangeCalculator.SetExtraLines(e.NumExtraLines, e.ExtraLines, e.ExtraLineAddEnds, e.GridLine1(0), e.GridLine2(0), e.GridLine1(1), e.GridLine2(1))
+                    AxisRangeCalculator.InitExtraLines(e.NumExtraLines, e.ExtraLines, e.ExtraLineAddEnds, e.GridLine1(0), e.GridLine2(0), e.GridLine1(1), e.GridLine2(1))
 
                     showLines = False
 
