@@ -88,6 +88,9 @@ Partial Module LineRenderer
                 fromLen = -tick.Length \ 2 : toLen = tick.Length - tick.Length \ 2
         End Select
         Dim brush As System.Drawing.Brush = Nothing
+        ' A gradient fill spans the axis's reach of its tick marks.
+        tick.TickFill.Bounds = New RectangleF(Math.Min(axis.AX0, axis.AX1) - tick.Length, Math.Min(axis.AY0, axis.AY1) - tick.Length,
+                                              Math.Abs(axis.AX1 - axis.AX0) + 2 * tick.Length, Math.Abs(axis.AY1 - axis.AY0) + 2 * tick.Length)
         ChartHelpers.CreateFillBrush(AxisRangeCalculator.TransparencyToAlpha(tick.Transparency), 0, tick.TickFill, brush)
         Using tickPen As New Pen(brush, Math.Max(1, tick.Width))
             If axis.WhichAxis = 0 Or axis.WhichAxis = 1 Then
