@@ -36,7 +36,7 @@ Public Class LayoutInfrastructureTests
     Public Sub ExactPowerOfTheUpperOneSidedBinomialTest()
         Dim run As PassTypes.PASSProp1aType
         Dim settings As PassTypes.PassProp1Type
-        settings.AltHypo = PASS_15.Enums._AltHypo.OneSidedRight
+        settings.AltHypo = BRAVATRO.Enums._AltHypo.OneSidedRight
         run.P0 = 0.5 : run.P1 = 0.7 : run.N = 20 : run.Alpha = 0.05
         ReDim run.T(0)
         PowerCalculator2.ComputeCriticalValues(run, settings)

@@ -17,10 +17,10 @@ Public Class LayoutUtilitiesTests
 
     <Fact>
     Public Sub BinomialCdfAndItsInverse()
-        Assert.Equal(0.0546875, BinomCDF(2, 10, 0.5, 0), 9)
-        Assert.Equal(2.0, BinomCDFi(0.05, 10, 0.5, 0))
+        Assert.Equal(0.0546875, Charting.ProbabilityFunctions.BinomCDF(2, 10, 0.5, 0), 9)
+        Assert.Equal(2.0, Charting.ProbabilityFunctions.BinomCDFi(0.05, 10, 0.5, 0))
         ' Finite population: 5 of 10 successes, sample 10 holds all of them.
-        Assert.Equal(0.0, BinomCDF(4, 10, 0.5, 10), 9)
+        Assert.Equal(0.0, Charting.ProbabilityFunctions.BinomCDF(4, 10, 0.5, 10), 9)
     End Sub
 
     <Fact>

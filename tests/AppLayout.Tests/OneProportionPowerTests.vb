@@ -1,5 +1,5 @@
 Imports App.Layout
-Imports PASS_15.Enums
+Imports BRAVATRO.Enums
 
 Public Class OneProportionPowerTests
     ' H0 p = 0.5 against p1 = 0.8 with n = 10 and alpha = 0.05, the values loaded from column 1

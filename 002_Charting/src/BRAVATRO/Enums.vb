@@ -15,22 +15,11 @@ Public Module Enums
         Active = 1
     End Enum
 
+    ''' <summary>Alternative of a one-sample test: not equal, less than, greater than.</summary>
     Public Enum _AltHypo
-        NotEqual = 0
-        LessThan = 1
-        GreaterThan = 2
-    End Enum
-
-    Public Enum _AltHypo2
         TwoSided = 0
-        OneSided = 1
-    End Enum
-
-    Public Enum _AltHypoDirection2
-        TwoSided = 0
-        Up = 1
-        Down = 2
-        UpAndDown = 3
+        OneSidedLeft = 1
+        OneSidedRight = 2
     End Enum
 
     Public Enum _Ax

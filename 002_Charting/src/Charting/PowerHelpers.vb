@@ -13,8 +13,8 @@ Friend NotInheritable Class PowerHelpers
     ''' </summary>
     Private Sub SetupStudy(ByRef column As Integer,
                            ByRef values As Double(,),
-                           ByRef study As PassMarkovModule.PASSProp1aType,
-                           ByRef accept As PassMarkovModule.PassProp1TypeAccept)
+                           ByRef study As PassTypes.PASSProp1aType,
+                           ByRef accept As PassTypes.PassProp1Type)
 
         '--------------------------------------------------------------
         study.Finish = 0
@@ -22,7 +22,7 @@ Friend NotInheritable Class PowerHelpers
 
         study.P0 = values(4, column)
         Dim PropInc As Integer
-        PowerCalc.ComputeP1(0, accept.ParmType, values(2, column), study.P0, study.P1, PropInc)
+        PowerCalculator2.SolveForParameter(0, accept.ParmType, values(2, column), study.P0, study.P1, PropInc)
 
         study.N = values(3, column)
         ' An N below 1 is raised to 1, so a study never starts from an empty sample.
@@ -41,17 +41,17 @@ Friend NotInheritable Class PowerHelpers
                 ' One-sided direction follows P1 against P0. When P1 equals P0, the test becomes
                 ' LessThan.
                 If study.P1 > study.P0 Then
-                    accept.AltHypo = Enums._AltHypo.GreaterThan
+                    accept.AltHypo = Enums._AltHypo.OneSidedRight
                 Else
-                    accept.AltHypo = Enums._AltHypo.LessThan
+                    accept.AltHypo = Enums._AltHypo.OneSidedLeft
                 End If
 
             Case EnumsFromPASS._AltHypo2.TwoSided
-                accept.AltHypo = Enums._AltHypo.NotEqual
+                accept.AltHypo = Enums._AltHypo.TwoSided
 
         End Select
 
-        If accept.CalcApproxPower = 0 Then PowerCalc.InitializeSearch(study, accept)
+        If accept.CalcApproxPower = 0 Then PowerCalculator2.ComputeCriticalValues(study, accept)
 
     End Sub
 
@@ -67,7 +67,7 @@ Friend NotInheritable Class PowerHelpers
     Private Sub SetAltHypoDirection(ByVal counts As Integer(),
                                     ByVal effectValues As Double(),
                                     ByVal p0Values As Double(),
-                                    ByRef accept As PassMarkovModule.PassProp1TypeAccept)
+                                    ByRef accept As PassTypes.PassProp1Type)
         '-----------------
         Dim PropDec As Integer
         Dim PropSave As Double
@@ -84,11 +84,11 @@ Friend NotInheritable Class PowerHelpers
                 Else
                     For k As Integer = 1 To counts(4)
                         For m As Integer = 1 To counts(2)
-                            PowerCalc.ComputeP1(0, accept.ParmType, effectValues(m), p0Values(k), PropSave, PropDec)
+                            PowerCalculator2.SolveForParameter(0, accept.ParmType, effectValues(m), p0Values(k), PropSave, PropDec)
                             ' The current direction is passed back in, so the result builds up
                             ' over all pairs and depends on what the caller left in
                             ' AltHypoDirection.
-                            accept.AltHypoDirection = PowerCalc.UpdateDirection(PropSave, p0Values(k), accept.AltHypoDirection)
+                            accept.AltHypoDirection = PowerCalculator2.GetAltDirection(PropSave, p0Values(k), accept.AltHypoDirection)
                             ' Once UpAndDown is reached, the remaining pairs are not checked.
                             If accept.AltHypoDirection = EnumsFromPASS._AltHypoDirection2.UpAndDown Then Exit Sub
                         Next

@@ -67,15 +67,15 @@ Friend NotInheritable Class PowerSolver
     Private rulers() As PlotData.RulerType
     Private labelsExtra() As String
     Private labels() As String
-    Private acceptInput As PassMarkovModule.PassProp1TypeAccept
+    Private acceptInput As PassTypes.PassProp1Type
     Private elapsedTicks As Long
-    Private Metrics As PassMarkovModule.PASSProp1aType
+    Private Metrics As PassTypes.PASSProp1aType
     Private chartTitles As PlotData.PassChartTitlesTypeAccept
     Private rowLabels() As String
     Private columnLabels() As String
     Private passValues(,) As Double
     Private columnValues() As Double
-    Private results() As PassMarkovModule.PASSProp1aType
+    Private results() As PassTypes.PASSProp1aType
     Private panel As BRAVATRO.PanelFrm
     Private dataRecords() As PlotData.VariableInfo
     Private startTicks As Long
@@ -84,12 +84,12 @@ Friend NotInheritable Class PowerSolver
     ''' Widens the N range by tenfold steps until the target power is met, then bisects, logging
     ''' each trial N rounded up.
     ''' </summary>
-    Private Sub SolveForN(ByRef prop As PassMarkovModule.PASSProp1aType _
-            , ByRef accept As PassMarkovModule.PassProp1TypeAccept, ByRef frm As BRAVATRO.PanelFrm)
+    Private Sub SolveForN(ByRef prop As PassTypes.PASSProp1aType _
+            , ByRef accept As PassTypes.PassProp1Type, ByRef frm As BRAVATRO.PanelFrm)
         'Find N such that power >= desired
         Dim found As Integer
         Dim lowPower As Double
-        Dim trial As PassMarkovModule.PASSProp1aType
+        Dim trial As PassTypes.PASSProp1aType
         Dim lowN As Double
         lowN = 0.00000000000000000001
         Dim iter1 As Integer
@@ -102,7 +102,7 @@ Friend NotInheritable Class PowerSolver
         If accept.PopN > 0 Then
             highN = Math.Min(highN, accept.PopN)
         End If
-        trial = CType(AppHelpers.DeepCopy(prop), PassMarkovModule.PASSProp1aType)
+        trial = CType(AppHelpers.DeepCopy(prop), PassTypes.PASSProp1aType)
         found = 0
         ' When P1 equals P0, no search is run, found stays 0, and the no-solution markers are
         ' written.
@@ -110,9 +110,9 @@ Friend NotInheritable Class PowerSolver
             For iter1 = 1 To 1000
                 trial.N = highN
                 If (accept.CalcApproxPower = 0) Then
-                    Call PowerCalc.SetupExact(trial, accept)
+                    Call PowerCalculator2.ComputeCriticalValues(trial, accept)
                 End If
-                Call PowerCalc.CalcPower(trial, accept)
+                Call PowerCalculator2.ComputeApproxPower(trial, accept)
                 If (trial.PowerTrial >= prop.Power) Then
                     highN = trial.N
                     found = 1
@@ -143,9 +143,9 @@ Friend NotInheritable Class PowerSolver
                 End With
 
                 If (accept.CalcApproxPower = 0) Then
-                    Call PowerCalc.SetupExact(trial, accept)
+                    Call PowerCalculator2.ComputeCriticalValues(trial, accept)
                 End If
-                Call PowerCalc.CalcPower(trial, accept)
+                Call PowerCalculator2.ComputeApproxPower(trial, accept)
                 If (trial.PowerTrial >= prop.Power) Then
                     highN = trial.N
                     highPower = trial.PowerTrial
@@ -165,7 +165,7 @@ Friend NotInheritable Class PowerSolver
             ' Rounding highN up keeps the side that met the target, so the reported N is a whole
             ' number.
             prop.N = Math.Ceiling(highN)
-            Call PowerCalc.CalcPower(prop, accept)
+            Call PowerCalculator2.ComputeApproxPower(prop, accept)
         Else
             ' -1.7E+308 marks no solution in N, Alpha and Power.
             prop.N = -1.7E+308
@@ -178,13 +178,13 @@ Friend NotInheritable Class PowerSolver
     ''' Bisects for the P1 nearest P0 that still reaches the target power, given N, on the side
     ''' chosen by Search.
     ''' </summary>
-    Private Sub SolveForP1(ByRef prop As PassMarkovModule.PASSProp1aType _
-            , ByRef accept As PassMarkovModule.PassProp1TypeAccept, ByRef frm As BRAVATRO.PanelFrm)
+    Private Sub SolveForP1(ByRef prop As PassTypes.PASSProp1aType _
+            , ByRef accept As PassTypes.PassProp1Type, ByRef frm As BRAVATRO.PanelFrm)
         'Given N, do Cross Search
 
         Dim found As Integer
         Dim lowP1 As Double
-        Dim trial As PassMarkovModule.PASSProp1aType
+        Dim trial As PassTypes.PASSProp1aType
         Dim highP1 As Double
         Dim iter1 As Integer
         Dim lowPower As Double
@@ -203,11 +203,11 @@ Friend NotInheritable Class PowerSolver
 
                 highP1 = 1.0#
 
-                trial = CType(AppHelpers.DeepCopy(prop), PassMarkovModule.PASSProp1aType)
+                trial = CType(AppHelpers.DeepCopy(prop), PassTypes.PASSProp1aType)
                 found = 0
                 For iter1 = 1 To 1000
                     trial.P1 = highP1
-                    Call PowerCalc.CalcPower(trial, accept)
+                    Call PowerCalculator2.ComputeApproxPower(trial, accept)
                     If (trial.PowerTrial >= prop.Power) Then
                         highP1 = trial.P1
                         found = 1
@@ -225,7 +225,7 @@ Friend NotInheritable Class PowerSolver
                         With frm
                           RichTextHelper.AppendNote(.RichTextBox_Notes, StringTable2.GetText(800472) + CStr(trial.P1))
                         End With
-                        Call PowerCalc.CalcPower(trial, accept)
+                        Call PowerCalculator2.ComputeApproxPower(trial, accept)
                         If (trial.PowerTrial >= prop.Power) Then
                             highP1 = trial.P1
                             highPower = trial.PowerTrial
@@ -239,7 +239,7 @@ Friend NotInheritable Class PowerSolver
                     ' highP1 is the side that met the target, and its power is recomputed so
                     ' PowerTrial matches the returned P1.
                     trial.P1 = highP1
-                    Call PowerCalc.CalcPower(trial, accept)
+                    Call PowerCalculator2.ComputeApproxPower(trial, accept)
                     prop.PowerTrial = trial.PowerTrial
                     prop.P1 = trial.P1
                 Else
@@ -250,9 +250,9 @@ Friend NotInheritable Class PowerSolver
                 startP1 = 1.0E-200
                 endP1 = prop.P0 - 1.0E-200
 
-                trial = CType(AppHelpers.DeepCopy(prop), PassMarkovModule.PASSProp1aType)
+                trial = CType(AppHelpers.DeepCopy(prop), PassTypes.PASSProp1aType)
                 trial.P1 = startP1
-                Call PowerCalc.CalcPower(trial, accept)
+                Call PowerCalculator2.ComputeApproxPower(trial, accept)
                 ' The search only runs if a P1 near zero already beats the target, strictly.
                 ' Otherwise no P1 below P0 can be reported and the markers are set.
                 If (trial.PowerTrial > prop.Power) Then
@@ -265,7 +265,7 @@ Friend NotInheritable Class PowerSolver
                         With frm
                           RichTextHelper.AppendNote(.RichTextBox_Notes, StringTable2.GetText(800472) + CStr(trial.P1))
                         End With
-                        Call PowerCalc.CalcPower(trial, accept)
+                        Call PowerCalculator2.ComputeApproxPower(trial, accept)
                         If (trial.PowerTrial >= prop.Power) Then
                             ' The lower side is the one that meets the target, so startP1 is the
                             ' P1 returned.
@@ -279,7 +279,7 @@ Friend NotInheritable Class PowerSolver
                         If (diff < 0.00000001#) Then Exit For
                     Next
                     trial.P1 = startP1
-                    Call PowerCalc.CalcPower(trial, accept)
+                    Call PowerCalculator2.ComputeApproxPower(trial, accept)
                     prop.PowerTrial = trial.PowerTrial
                     prop.P1 = trial.P1
                 Else
@@ -295,7 +295,7 @@ Friend NotInheritable Class PowerSolver
     ''' out the direction.
     ''' </summary>
     Private Sub MakeSolution(ByRef col As Integer, ByRef values As Double(,) _
-            , ByRef prop As PassMarkovModule.PASSProp1aType, ByRef accept As PassMarkovModule.PassProp1TypeAccept)
+            , ByRef prop As PassTypes.PASSProp1aType, ByRef accept As PassTypes.PassProp1Type)
         'Make a single solution
         Dim dummy As Integer
 
@@ -306,7 +306,7 @@ Friend NotInheritable Class PowerSolver
             ' row 3 is N, row 4 is alpha and row 5 is beta.
             .P0 = values(1, col)
             'Next found to P1
-            PowerCalc.ConvertParm(0, accept.ParmType, values(2, col), .P0, .P1, dummy)
+            PowerCalculator2.SolveForParameter(0, accept.ParmType, values(2, col), .P0, .P1, dummy)
             .N = values(3, col)
             ' N below 1 is raised to 1.
             If (.N < 1) Then .N = 1
@@ -331,21 +331,21 @@ Friend NotInheritable Class PowerSolver
                 ' One-sided direction follows where P1 sits relative to P0. A P1 equal to P0 falls
                 ' to LessThan.
                 If (prop.P1 > prop.P0) Then
-                  .AltHypo = _AltHypo.GreaterThan
+                  .AltHypo = _AltHypo.OneSidedRight
                 Else
-                  .AltHypo = _AltHypo.LessThan
+                  .AltHypo = _AltHypo.OneSidedLeft
                 End If
               Case _AltHypo2.TwoSided
-                .AltHypo = _AltHypo.NotEqual
+                .AltHypo = _AltHypo.TwoSided
             End Select
             ' The exact setup runs only after AltHypo is fixed, so it is called with the final
             ' direction.
-            If (.CalcApproxPower = 0) Then Call PowerCalc.SetupExact(prop, accept)
+            If (.CalcApproxPower = 0) Then Call PowerCalculator2.ComputeCriticalValues(prop, accept)
         End With
 
     End Sub
     Private Sub SetAltHypoDirection(ByVal dims() As Integer, ByVal parmValues() As Double _
-      , ByVal p0Values() As Double, ByRef accept As PassMarkovModule.PassProp1TypeAccept)
+      , ByVal p0Values() As Double, ByRef accept As PassTypes.PassProp1Type)
         'Determine if an Alt. of >, <, or two sided is possible; returns AlternativeNeither (ANy)
         Dim row As Integer
         Dim col As Integer
@@ -369,11 +369,11 @@ Friend NotInheritable Class PowerSolver
                 For row = 1 To dims(1)
                     'Do for each column
                     For col = 1 To dims(2)
-                      PowerCalc.ConvertParm(0, _
+                      PowerCalculator2.SolveForParameter(0, _
                         accept.ParmType, parmValues(col), p0Values(row), p1, dummy)
                         ' The current direction is passed in and updated, so the value held in
                         ' accept before this call feeds the first combination.
-                        accept.AltHypoDirection = PowerCalc.GetAltDirection(p1, p0Values(row), accept.AltHypoDirection)
+                        accept.AltHypoDirection = PowerCalculator2.GetAltDirection(p1, p0Values(row), accept.AltHypoDirection)
                       ' Scanning stops as soon as UpAndDown is reached.
                       If (accept.AltHypoDirection = _AltHypoDirection2.UpAndDown) Then Exit Sub
                     Next
@@ -385,7 +385,7 @@ Friend NotInheritable Class PowerSolver
 
     End Sub
 
-    Private Sub WriteResultsNotes(ByVal procType As Integer, ByRef accept As PassMarkovModule.PassProp1TypeAccept _
+    Private Sub WriteResultsNotes(ByVal procType As Integer, ByRef accept As PassTypes.PassProp1Type _
       , ByVal writer As PlotData.HeType)
         'Make results sheet
         Dim sampleText As String

@@ -3,7 +3,7 @@ Option Explicit On
 
 Namespace Charting
     ''' <summary>Binomial probabilities for the order-statistic (distribution-free) intervals.</summary>
-    Module ProbabilityFunctions
+    Partial Public Module ProbabilityFunctions
 
         ''' <summary>
         ''' For X ~ Binomial(n, p): kind 0 gives the lower tail P(X &lt;= k), any other kind the

@@ -247,7 +247,7 @@ Public Module Enums
         [Single]
     End Enum
 
-    ''' <summary>Direction of the alternative, two-sided first as in _AltHypo.</summary>
+    ''' <summary>Direction of the alternative, two-sided first as in BRAVATRO.Enums._AltHypo.</summary>
     Public Enum _AltHypoDirection2
         TwoSided = 0
         Up = 1
@@ -258,13 +258,6 @@ Public Module Enums
     Public Enum _AltHypo2
         TwoSided = 0
         OneSided = 1
-    End Enum
-
-    ''' <summary>Alternative of a one-sample test, in the order not equal, less than, greater than.</summary>
-    Public Enum _AltHypo
-        TwoSided = 0
-        OneSidedLeft = 1
-        OneSidedRight = 2
     End Enum
 
     ''' <summary>Procedure numbers (the Pass number of a panel).</summary>

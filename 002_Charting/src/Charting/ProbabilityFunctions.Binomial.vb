@@ -1,8 +1,10 @@
+Namespace Charting
 ''' <summary>
 ''' The binomial (finite population: hypergeometric) probabilities and the short-named normal
-''' and t functions that the proportion power calculations call unqualified.
+''' and t functions that the proportion power calculations call unqualified (SwapValues is
+''' MathHelper's).
 ''' </summary>
-Public Module ProbabilityFunctions
+Partial Public Module ProbabilityFunctions
 
     ''' <summary>
     ''' P(X = Cnt) for X binomial with N trials and success probability P. ErrorFlag is set to
@@ -56,23 +58,19 @@ Public Module ProbabilityFunctions
     End Function
 
     Public Function ucNormalCDF(ByVal Z As Double) As Double
-        Return DistributionFunctions.NormalCdf(Z)
+        Return MathHelper2.NormalCdf(Z)
     End Function
 
     Public Function ucNormalQtl1(ByVal P As Double) As Double
-        Return DistributionFunctions.NormalInverse(P)
+        Return MathHelper2.InverseNormal(P)
     End Function
 
     Public Function ucTCDFi(ByVal P As Double, ByVal DF As Double) As Double
-        Return DistributionFunctions.InverseT(P, DF)
+        Return MathHelper2.InverseT(P, DF)
     End Function
 
     Public Sub SwapD(ByRef A As Double, ByRef B As Double)
-        NumericConverter.Swap(A, B)
-    End Sub
-
-    Public Sub SwapValues(ByRef A As Double, ByRef B As Double)
-        NumericConverter.Swap(A, B)
+        MathHelper.Swap(A, B)
     End Sub
 
     ' Hypergeometric P(X = x): population PopN with Round(P * PopN) successes, sample N.
@@ -83,7 +81,8 @@ Public Module ProbabilityFunctions
     End Function
 
     Private Function LogChoose(ByVal n As Double, ByVal k As Double) As Double
-        Return DistributionFunctions.LogGamma(n + 1.0#) - DistributionFunctions.LogGamma(k + 1.0#) - DistributionFunctions.LogGamma(n - k + 1.0#)
+        Return MathHelper2.LogGamma(n + 1.0#) - MathHelper2.LogGamma(k + 1.0#) - MathHelper2.LogGamma(n - k + 1.0#)
     End Function
 
 End Module
+End Namespace

@@ -1,4 +1,4 @@
-Partial Module PowerCalculator2
+Partial Public Module PowerCalculator2
 
     ''' <summary>
     ''' Turns the entered value Val into the proportion P, using Parm as directed by WhichParm. 0

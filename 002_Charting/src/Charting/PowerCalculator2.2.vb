@@ -1,5 +1,5 @@
 Imports System.Math
-Imports PASS_15.Enums
+Imports BRAVATRO.Enums
 
 Partial Module PowerCalculator2
 
