@@ -687,37 +687,6 @@ End Structure
     Public TrialDisable As Boolean
 End Structure
 
-<Serializable()> Public Structure PassChartTitlesType
-    Public ARatio As Integer
-    Public Fmt As Integer
-    Public IdSkip As Integer
-    Public IdBeta As Integer
-    Public IdPower As Integer
-    Public IdUniform As Integer
-    Public KFlag As Integer
-    Public KFmt As Integer
-    Public Kjt As Integer
-    Public KStr As String
-    Public LeadFlag As Integer
-    Public LeadStr As String
-    Public MFlag As Integer
-    Public ManovaPlot2Flag As Integer
-    Public MStr As String
-    Public MFmt As Integer
-    Public Mjt As Integer
-    Public NumTails As Integer
-    Public NumParmIdStrs As Integer
-    Public Pct() As Integer
-    Public PctFlag As Integer
-    Public S1 As String
-    Public Special As Integer
-    Public TailID As Integer
-    Public TailStr As String
-    Public TestName As String
-    Public WithFlag As Integer
-    Public LimitFlag As Integer 'Used to flag if F-T Limit plot
-End Structure
-
 <Serializable()> Public Structure PassChartType
     Public Interactive As Integer
     Public PowerDisplay As Integer

@@ -70,7 +70,7 @@ Friend NotInheritable Class PowerSolver
     Private acceptInput As PassTypes.PassProp1Type
     Private elapsedTicks As Long
     Private Metrics As PassTypes.PASSProp1aType
-    Private chartTitles As PlotData.PassChartTitlesTypeAccept
+    Private chartTitles As PassChartTitlesType
     Private rowLabels() As String
     Private columnLabels() As String
     Private passValues(,) As Double
