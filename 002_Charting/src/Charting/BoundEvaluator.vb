@@ -8,7 +8,7 @@ Namespace Charting
     ''' failures 2, target, 0}; the limit is the parameter where the selector's statistic equals
     ''' the target (+|z| gives the lower limit, -|z| the upper; selectors 6 and 8 take z²).
     ''' </summary>
-    Module BoundEvaluator
+    Partial Module BoundEvaluator
 
         Private Const Missing As Double = -1.7E+308
 
@@ -18,7 +18,10 @@ Namespace Charting
         ''' inside the bracket. Selectors: 3 difference (Farrington-Manning score), 103 difference
         ''' (Miettinen-Nurminen score), 19 ratio (Farrington-Manning), 119 ratio
         ''' (Miettinen-Nurminen), 6 and 8 ratio (Koopman's chi-square score against z²), 20 odds
-        ''' ratio (exact conditional), 120 odds ratio (exact conditional, mid-P). Other selectors
+        ''' ratio (exact conditional), 120 odds ratio (exact conditional, mid-P), 12 the z at which
+        ''' the limit of method args(7) (lower when args(6) is 1) meets args(5), 17 and 18 the
+        ''' difference where the score test's two- or one-sided p-value meets alpha (args laid out as
+        ''' HypothesisTests.ComputeConfidenceLimits does). Other selectors
         ''' give -1.7E+308.
         ''' </summary>
         Public Function SolveRoot(ByVal selector As Integer, ByVal mode As Integer, ByVal low As Double, ByVal high As Double, ByVal tolerance As Double, ByVal args() As Double, ByVal maxIter As Integer) As Double
@@ -45,7 +48,7 @@ Namespace Charting
             Return (low + high) / 2
         End Function
 
-        Private Function Discrepancy(ByVal selector As Integer, ByVal value As Double, ByVal args() As Double) As Double
+        Friend Function Discrepancy(ByVal selector As Integer, ByVal value As Double, ByVal args() As Double) As Double
             Dim x1 As Double = args(1), n1 As Double = args(1) + args(2)
             Dim x2 As Double = args(3), n2 As Double = args(3) + args(4)
             Dim target As Double = args(5)
@@ -58,13 +61,33 @@ Namespace Charting
                     Return RatioChiSquare(x1, n1, x2, n2, value) - target
                 Case 20, 120
                     Return ExactOddsTail(x1, n1, x2, n2, value, target, selector = 120)
+                Case 17, 18
+                    ' HypothesisTests' layout {0, x1, x2, failures 1, failures 2, zero method,
+                    ' zero value, alpha}: the score test's p-value of the difference at value
+                    ' (two-sided for 17, one-sided for 18) minus alpha. A zero method other than 0
+                    ' adds the zero value to every cell when one of them is 0.
+                    Dim c1 As Double = args(1), c2 As Double = args(3), c3 As Double = args(2), c4 As Double = args(4)
+                    If args(5) <> 0 AndAlso (c1 = 0 OrElse c2 = 0 OrElse c3 = 0 OrElse c4 = 0) Then
+                        c1 += args(6) : c2 += args(6) : c3 += args(6) : c4 += args(6)
+                    End If
+                    Dim z As Double = DifferenceScore(c1, c1 + c2, c3, c3 + c4, value, False)
+                    Dim tail As Double = 1 - MathHelper2.NormalCdf(Math.Abs(z))
+                    Return If(selector = 17, 2 * tail, tail) - args(7)
+                Case 12
+                    ' value is a z: the limit of method args(7) at that z (lower when args(6) is 1)
+                    ' minus the bound args(5).
+                    Dim limits As EquivalenceTests.ConLimType
+                    EffectEstimator.ComputeLimits(CInt(args(7)), args(1), args(2), args(3), args(4), value, limits)
+                    Dim limit As Double = If(args(6) = 1, limits.Lower, limits.Upper)
+                    If limit = Missing Then Return Double.NaN
+                    Return limit - target
                 Case Else
                     Return Double.NaN
             End Select
         End Function
 
         ''' <summary>(p1 - p2 - delta) / SE under the restricted estimates for p1 - p2 = delta.</summary>
-        Private Function DifferenceScore(ByVal x1 As Double, ByVal n1 As Double, ByVal x2 As Double, ByVal n2 As Double, ByVal delta As Double, ByVal unbiased As Boolean) As Double
+        Friend Function DifferenceScore(ByVal x1 As Double, ByVal n1 As Double, ByVal x2 As Double, ByVal n2 As Double, ByVal delta As Double, ByVal unbiased As Boolean) As Double
             Dim total As Double = n1 + n2
             ' Restricted maximum likelihood estimate of p2 (Miettinen and Nurminen's cubic)
             Dim l3 As Double = total
@@ -101,7 +124,7 @@ Namespace Charting
         End Sub
 
         ''' <summary>(p1 - phi · p2) / SE under the restricted estimates for p1 / p2 = phi.</summary>
-        Private Function RatioScore(ByVal x1 As Double, ByVal n1 As Double, ByVal x2 As Double, ByVal n2 As Double, ByVal phi As Double, ByVal unbiased As Boolean) As Double
+        Friend Function RatioScore(ByVal x1 As Double, ByVal n1 As Double, ByVal x2 As Double, ByVal n2 As Double, ByVal phi As Double, ByVal unbiased As Boolean) As Double
             Dim p1, p2 As Double
             RatioEstimates(x1, n1, x2, n2, phi, p1, p2)
             Dim variance As Double = p1 * (1 - p1) / n1 + phi * phi * p2 * (1 - p2) / n2
