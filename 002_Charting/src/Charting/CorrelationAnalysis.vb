@@ -249,7 +249,7 @@ Friend NotInheritable Class CorrelationAnalysis
                 End If
                 For varIndex = 1 To printCounts(2)
                     MatrixPrinter.ComputeBlockPosition(obsIndex, varIndex, cellRow, cellCol)
-                    ExportHelpers.StoreRowValue(spearmanMatrix(cellRow, cellCol), 2, varIndex, obsIndex, printCounts, printIndex)
+                    ExportHelpers.StoreResultValue(spearmanMatrix(cellRow, cellCol), 2, varIndex, obsIndex, printCounts, printIndex)
                 Next varIndex
             Next obsIndex
         End If
@@ -496,7 +496,7 @@ Friend NotInheritable Class CorrelationAnalysis
                 End If
                 For varIndex = 1 To printCounts(1)
                     MatrixPrinter.ComputeBlockPosition(obsIndex, varIndex, cellRow, cellCol)
-                    ExportHelpers.StoreRowValue(pearsonMatrix(cellRow, cellCol), 1, varIndex, obsIndex, printCounts, printIndex)
+                    ExportHelpers.StoreResultValue(pearsonMatrix(cellRow, cellCol), 1, varIndex, obsIndex, printCounts, printIndex)
                 Next varIndex
             Next obsIndex
         End If

@@ -20,7 +20,7 @@ NotInheritable Partial Friend Class FitReportWriter
             Cells(67).Values(0) = StringTable2.GetText(591404)
         End If
         Dim TempStr1 As String = Cells(67).Values(0)
-        Call ParserHelpers.ParseTimes(TempStr1, d.FPT.XTranMax, d.NumTimes, d.Time)
+        Call ParserHelpers.ParseStepScale(TempStr1, d.FPT.XTranMax, d.NumTimes, d.Time)
         Cells(67).Values(0) = TempStr1
         ' Err indexes the message table and is reported only after the times have been parsed.
         If Err > 0 Then

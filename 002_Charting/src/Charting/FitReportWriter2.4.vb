@@ -23,7 +23,7 @@ Partial Friend NotInheritable Class FitReportWriter2
     ReDim D.FPT.Xtrans(99)
     ReDim D.FPT.Xtransnos(99)
     ReDim D.FPT.Ytrans(99)
-    ArrayHelper.Initial_InSp(D.FPT.InSp)
+    ArrayHelper.InitialiseSpecialFunctions(D.FPT.InSp)
     D.FPT.NumPlots = 0
     ' With NumPlots at 0 this still leaves one WmfName slot, index 0.
     ReDim D.WmfName(D.FPT.NumPlots)

@@ -18,11 +18,11 @@ Partial Friend NotInheritable Class FitReportWriter2
 
     CurveFitMath.PrepareFitData(d.FPT, d.Vt, CY, d.ResidTran, d.PredVal, d.XPwr, d.ResidRaw, d.XTran, d.YTran, d.XRaw, d.YRaw, i)
 
-    ' A blank limit cell gets the default text so GetXLimits never parses an empty string.
+    ' A blank limit cell gets the default text so ParseStepScale never parses an empty string.
     If Len(Trim(CStr(_settingCells(67).Values(0)))) = 0 Then _settingCells(67).Values(0) = StringTable2.GetText(591404)
     With _settingCells(67)
-      Call ParserHelpers.GetXLimits(.Values(0), d.FPT.XTranMax, d.NumTimes, d.Time)
-      ' GetXLimits has already run when a nonzero i from PrepareFitData selects the error message.
+      Call ParserHelpers.ParseStepScale(.Values(0), d.FPT.XTranMax, d.NumTimes, d.Time)
+      ' ParseStepScale has already run when a nonzero i from PrepareFitData selects the error message.
       If i > 0 Then
         d.FormError = _errorMessages(i)
         Exit Sub
