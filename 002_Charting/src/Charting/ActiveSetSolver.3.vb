@@ -10,7 +10,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 		Message = ""
 		Mode3 = 0
 		
-		If Left(HeaderText, 1) = StringTable2.GetText(171998) Then
+		If Strings.Left(HeaderText, 1) = StringTable2.GetText(171998) Then
 			HeaderText = StringTable2.GetText(5584) & HeaderText
 		End If
 		
@@ -173,7 +173,7 @@ Partial Friend NotInheritable Class ActiveSetSolver
 	
 	Private Sub ClassifyPrefix()
 		Dim prefixChars As String = ReportSettings.Separator & StringTable2.GetText(958266)
-		CurrentPrefix = Left(CurrentToken, 1)
+		CurrentPrefix = Strings.Left(CurrentToken, 1)
 		If CurrentPrefix = StringTable2.GetText(498776) Then
 			Caption = StringTable2.GetText(413405)
 		ElseIf InStr(prefixChars, CurrentPrefix) > 0 Then

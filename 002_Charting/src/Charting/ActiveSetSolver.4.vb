@@ -42,10 +42,10 @@ Partial Friend NotInheritable Class ActiveSetSolver
 				Footer = Keys(Kind)
 				' A first character missing from Extension makes InStr return 0, so Counts(0)
 				' gives its precedence.
-				Status = Counts(InStr(Extension, Left(CurrentToken, 1)))
+				Status = Counts(InStr(Extension, Strings.Left(CurrentToken, 1)))
 				' Operators of equal or higher precedence are popped first, so equal-precedence
 				' operators group left to right. Index > 1 stops the loop on an empty stack.
-				Do While Counts(InStr(Extension, Left(Footer, 1))) >= Status And Index > 1 _
+				Do While Counts(InStr(Extension, Strings.Left(Footer, 1))) >= Status And Index > 1 _
 					And Footer <> StringTable2.GetText(36886) And Footer <> StringTable2.GetText(37187) And Footer <> ValueModule.DefaultCode
 					Codes(Category) = Footer
 					Category = Category + 1
