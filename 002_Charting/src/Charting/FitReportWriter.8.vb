@@ -112,7 +112,7 @@ Partial Friend NotInheritable Class FitReportWriter
 
                 If d.FPT.FixedBound(p) <> 0.0R Then
 
-                    ComputeYHat(d)
+                    ComputeFittedValue(d)
 
                     ' This is the unperturbed prediction that each forward difference is measured
                     ' from.
@@ -127,7 +127,7 @@ Partial Friend NotInheritable Class FitReportWriter
                         dStep = d.FPT.DerivStep * (Math.Abs(AlphaM) + d.FPT.DerivStep)
                         d.FPT.Beta(p) = d.FPT.Beta(p) + dStep
 
-                        ComputeYHat(d)
+                        ComputeFittedValue(d)
 
                         ' If the perturbed prediction is missing, the gradient for this parameter
                         ' stays zero.
@@ -160,7 +160,7 @@ Partial Friend NotInheritable Class FitReportWriter
 
         Else
 
-            ComputeYHat(d)
+            ComputeFittedValue(d)
             d.Yhat0 = d.YYHat
 
             d.SdErrYhat = d.FPT.SdErr
