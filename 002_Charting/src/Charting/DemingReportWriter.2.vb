@@ -100,7 +100,7 @@ Namespace Charting
                         Call AppHelpers.DoEvents()
                         Call RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(885436) & Row1)
                     End If
-                    If ConditionChecker.IsRowIncluded(Row1) Then
+                    If ConditionChecker.TryAdvance(Row1) Then
                         'get grouping levels
                         _regression.NumRowsProcessed = _regression.NumRowsProcessed + 1
                         ' The first pass reads only the grouping value, reusing xValues as the
@@ -155,7 +155,7 @@ Namespace Charting
                     Call AppHelpers.DoEvents()
                     Call RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(885483) & Row)
                 End If
-                If ConditionChecker.IsRowIncluded(Row) Then
+                If ConditionChecker.TryAdvance(Row) Then
                     'GET DATA
                     'get grouping levels
                     Call ExportHelpers.ApplyRowValues(Row, _regression.NumGroupingVars, G, groupValues, gFlag)
