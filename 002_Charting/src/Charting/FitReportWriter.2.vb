@@ -11,7 +11,7 @@ Namespace Charting
         ''' </summary>
         Private Sub LoadSettings(ByRef FIT As CurveFit.CFitType)
             Dim I As Integer
-            Call OpenList(FIT)
+            Call ReadFormatsAndPercentiles(FIT)
 
             With FIT
                 .FPT.YVar = .YVar
@@ -257,7 +257,7 @@ Namespace Charting
                 Dim RowLimit As Integer
                 ' RowLimit ends up as the furthest filled row among Y and both fit variables.
                 ' Blank cells above that row are still counted within it.
-                Dim SheetRows As Integer = ExportHelpers.GetRowLimit()
+                Dim SheetRows As Integer = ExportHelpers.GetLastDataRow()
                 RowLimit = ExportHelpers.FindLastFilledRow(.YVar, SheetRows)
                 Dim TempRowLimit As Integer
                 Dim V As Integer

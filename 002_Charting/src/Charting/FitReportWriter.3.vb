@@ -155,7 +155,7 @@ Partial Friend NotInheritable Class FitReportWriter
         ReDim d.Vt(d.NumVars)
         d.Vt(1).VarNo = d.XVar
         d.Vt(2).VarNo = d.YVar
-        ID = ExportHelpers.GetDataId()
+        ID = ExportHelpers.GetLastDataRow()
         ' NumObs is the deepest last filled row among Y, X and Y again, so columns of unequal
         ' length count to the longest.
         i = ExportHelpers.FindLastFilledRow(d.YVar, ID)
@@ -199,15 +199,15 @@ Partial Friend NotInheritable Class FitReportWriter
             .FmtPr = FormatHelpers.GetNumberFormat(Cells(106).Values(0), d.Dbl)
             .FmtPct = FormatHelpers.GetNumberFormat(Cells(126).Values(0), d.Dbl)
             .VariableNames = CInt(Cells(52).Values(0))
-            .YVar = ParserHelpers.FindVariable(1, Cells(1).Values(0))
-            .XVar = ParserHelpers.FindVariable(1, Cells(3).Values(0))
+            .YVar = ParserHelpers.ParseVariable(1, Cells(1).Values(0))
+            .XVar = ParserHelpers.ParseVariable(1, Cells(3).Values(0))
         End With
         ' ******************************************************************************************************************
         ' *
         ' *  Get the percentiles and make z values for plots.
         ' *
         ' ******************************************************************************************************************
-        d.NumPercentiles = ParserHelpers.ParseDistribution(1, CStr(Cells(66).Values(0)), d.Percentile, 0.00000000000001R, 99.999999999999R)
+        d.NumPercentiles = LineParser.FU_ReadArrayFromString(1, CStr(Cells(66).Values(0)), d.Percentile, 0.00000000000001R, 99.999999999999R)
         ReDim d.FPT.Z(d.NumPercentiles), d.FPTs.Z(d.NumPercentiles)
         Dim c As Integer
         For c = 1 To d.NumPercentiles

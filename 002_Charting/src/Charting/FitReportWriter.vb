@@ -28,7 +28,7 @@ NotInheritable Partial Friend Class FitReportWriter
         End If
     End Sub
     Private Sub InitializeFit(ByRef d As CurveFit.CFitType)
-        Call ClearFit(d)
+        Call ReadFormatsAndPercentiles(d)
         d.FPT.YVar = d.YVar
         d.FPT.LabY = ExportHelpers.BuildLabel(d.VariableNames, 0, 0, d.YVar)
         ' The cell holds a zero-based list index while transform numbers start at 1, so index 0
