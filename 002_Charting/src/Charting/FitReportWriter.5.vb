@@ -247,7 +247,7 @@ Partial Friend NotInheritable Class FitReportWriter
 				' A parameter that breaks its lower bound is clamped and marked -2.
 				If d.FPT.Beta(i) <= d.LowerBound(i) Then
 					If d.ShowIters = 1 Then
-						TempIter(d)
+						PlotIter(d)
 						d.Iter(d.NumIterLines).Flag = 1
 						d.Iter(d.NumIterLines).Message = d.BetaName(i) & " of " & CStr(CSng(d.FPT.Beta(i))) & " <= Lower Bound of " & CStr(CSng(d.LowerBound(i)))
 					End If
@@ -256,7 +256,7 @@ Partial Friend NotInheritable Class FitReportWriter
 				End If
 				If d.FPT.Beta(i) >= d.UpperBound(i) Then
 					If d.ShowIters = 1 Then
-						TempIter(d)
+						PlotIter(d)
 						d.Iter(d.NumIterLines).Flag = 1
 						d.Iter(d.NumIterLines).Message = d.BetaName(i) & " of " & CStr(CSng(d.FPT.Beta(i))) & " <= Lower Bound of " & CStr(CSng(d.UpperBound(i)))
 					End If
@@ -269,7 +269,7 @@ Partial Friend NotInheritable Class FitReportWriter
 						d.FPT.FixedBound(i) = 0.0#
 						d.FPT.NumParmsNotMasked = d.FPT.NumParmsNotMasked + 1
 						If d.ShowIters = 1 Then
-							TempIter(d)
+							PlotIter(d)
 							d.Iter(d.NumIterLines).Flag = 1
 							d.Iter(d.NumIterLines).Message = "New " & d.BetaName(i) & " is less than Upper Bound of " & CStr(CSng(d.UpperBound(i)))
 						End If

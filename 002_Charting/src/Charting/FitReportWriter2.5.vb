@@ -297,7 +297,7 @@ Partial Friend NotInheritable Class FitReportWriter2
                 FIT.FPT.NumParmsNotMasked = FIT.FPT.NumParmsNotMasked - 1
                 If FIT.FPT.Beta(k) <= FIT.LowerBound(k) Then
                     If FIT.ShowIters = 1 Then
-                        UPDATEITER(FIT)
+                        AddIterationLine(FIT)
                         FIT.Iter(FIT.NumIterLines).Just = 1
                         FIT.Iter(FIT.NumIterLines).IterData = FIT.BetaName(k) & StringTable2.GetText(824062) & CStr(CSng(FIT.FPT.Beta(k))) & StringTable2.GetText(819697) & CStr(CSng(FIT.LowerBound(k)))
                     End If
@@ -310,7 +310,7 @@ Partial Friend NotInheritable Class FitReportWriter2
 
                 If FIT.FPT.Beta(k) >= FIT.UpperBound(k) Then
                     If FIT.ShowIters = 1 Then
-                        UPDATEITER(FIT)
+                        AddIterationLine(FIT)
                         FIT.Iter(FIT.NumIterLines).Just = 1
                         FIT.Iter(FIT.NumIterLines).IterData = FIT.BetaName(k) & StringTable2.GetText(824062) & CStr(CSng(FIT.FPT.Beta(k))) & StringTable2.GetText(819697) & CStr(CSng(FIT.UpperBound(k)))
                     End If
@@ -323,7 +323,7 @@ Partial Friend NotInheritable Class FitReportWriter2
                         FIT.FPT.FixedBound(k) = 0
                         FIT.FPT.NumParmsNotMasked = FIT.FPT.NumParmsNotMasked + 1
                         If FIT.ShowIters = 1 Then
-                            UPDATEITER(FIT)
+                            AddIterationLine(FIT)
                             FIT.Iter(FIT.NumIterLines).Just = 1
                             FIT.Iter(FIT.NumIterLines).IterData = StringTable2.GetText(824087) & FIT.BetaName(k) & StringTable2.GetText(824120) & CStr(CSng(FIT.UpperBound(k)))
                         End If
