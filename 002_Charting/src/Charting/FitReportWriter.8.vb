@@ -284,7 +284,7 @@ Partial Friend NotInheritable Class FitReportWriter
         sre = -1.7E+308
 
         FoundN = 0
-        ShapiroWilkHelper.ShapiroWilk(cnt, S, sr, sre, FoundN)
+        ShapiroWilkHelper.ComputeSpread(cnt, S, sr, sre, FoundN)
 
         '------------------------------------------------------------------------------------
 
