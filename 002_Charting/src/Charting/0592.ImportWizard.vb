@@ -9,7 +9,7 @@ Partial Friend NotInheritable Class ImportForm
     ''' All, Refresh and View Data return before the step logic runs. Next, Back and Finish change
     ''' _activePane and then redraw the wizard for the new step.
     ''' </summary>
-    Private Sub NavigationButton_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub NavigationButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnCancel.Click, btnNext.Click, btnBack.Click, btnFinish.Click, btnSelectAll.Click, btnRefresh.Click, btnViewData.Click
         Dim g, j As Integer
         Dim holdstring As String
         Dim FieldNames() As String
@@ -180,9 +180,9 @@ Partial Friend NotInheritable Class ImportForm
                     .NumVarsToImport = 0
                     For j = 1 To _columnCount
                         ' Columns past the end of the preview grid are never counted as selected.
-                        If j <= PreviewSheet().ColumnCount Then
+                        If j <= PreviewSheet.ColumnCount Then
                             ' Grid columns are 0-based, so column j is read at j - 1.
-                            If ExportHelpers.IsColumnSelected(CStr(PreviewSheet().Columns(j - 1).Tag)) Then
+                            If ExportHelpers.IsColumnSelected(CStr(PreviewSheet.Columns(j - 1).Tag)) Then
                                 .NumVarsToImport += 1
                                 .ImportVar(.NumVarsToImport) = j
                             End If
@@ -221,14 +221,14 @@ Partial Friend NotInheritable Class ImportForm
                     ' differs, then SDTNewVarNo(1)=2 and SDTOrigVarNo(1)=4.
                     For x = 1 To _columnCount
                         ' The loop stops at the first selected column that lies outside the grid.
-                        If .ImportVar(x) > PreviewSheet().ColumnCount Then
+                        If .ImportVar(x) > PreviewSheet.ColumnCount Then
                             Exit For
                         End If
-                        If ExportHelpers.GetFieldType(CStr(PreviewSheet().Columns(.ImportVar(x) - 1).Tag)) <> ValueModule.DataKind.Ascending2 Then
+                        If ExportHelpers.GetFieldType(CStr(PreviewSheet.Columns(.ImportVar(x) - 1).Tag)) <> ValueModule.DataKind.Ascending2 Then
                             .NumSpecialDataTypes += 1
                             .SDTNewVarNo(.NumSpecialDataTypes) = x
                             .SDTOrigVarNo(.NumSpecialDataTypes) = .ImportVar(x)
-                            .SDTDataType(.NumSpecialDataTypes) = ExportHelpers.GetFieldType(CStr(PreviewSheet().Columns(.ImportVar(x) - 1).Tag))
+                            .SDTDataType(.NumSpecialDataTypes) = ExportHelpers.GetFieldType(CStr(PreviewSheet.Columns(.ImportVar(x) - 1).Tag))
                         End If
                     Next x
                     ' The arrays are shrunk to the count found and stay 1-based.
@@ -285,13 +285,13 @@ Partial Friend NotInheritable Class ImportForm
     ''' the enum values. The column is passed 1-based, and its current selection is read from the
     ''' column Tag.
     ''' </summary>
-    Private Sub ComboEditorNotify(ByVal sender As Object, ByVal e As FarPoint.Win.Spread.EditorNotifyEventArgs)
+    Private Sub ComboEditorNotify(ByVal sender As Object, ByVal e As FarPoint.Win.Spread.EditorNotifyEventArgs) Handles PreviewSpread.ComboSelChange
         Dim m As Integer
         If _isGridEditable Then
             If e.Row <= 1 Then 'In the first two rows
                 If TypeOf e.EditingControl Is FarPoint.Win.FpCombo Then
                     m = CType(e.EditingControl, FarPoint.Win.FpCombo).SelectedIndex
-                    ConfigureColumn(e.Column + 1, ExportHelpers.IsColumnSelected(CStr(PreviewSheet().Columns(e.Column).Tag)), CType(m, ValueModule.DataKind), True)
+                    ConfigureColumn(e.Column + 1, ExportHelpers.IsColumnSelected(CStr(PreviewSheet.Columns(e.Column).Tag)), CType(m, ValueModule.DataKind), True)
                 End If
             End If
         End If
@@ -301,13 +301,13 @@ Partial Friend NotInheritable Class ImportForm
     ''' This handler changes only the selection and keeps the column's current data kind from its
     ''' Tag. It runs only in rows 0 and 1 while the grid is editable.
     ''' </summary>
-    Private Sub CheckBoxEditorNotify(ByVal sender As Object, ByVal e As FarPoint.Win.Spread.EditorNotifyEventArgs)
+    Private Sub CheckBoxEditorNotify(ByVal sender As Object, ByVal e As FarPoint.Win.Spread.EditorNotifyEventArgs) Handles PreviewSpread.ButtonClicked
         Dim m As Boolean
         If _isGridEditable Then
             If e.Row <= 1 Then 'In the first two rows
                 If TypeOf e.EditingControl Is FarPoint.Win.FpCheckBox Then
                     m = CType(e.EditingControl, FarPoint.Win.FpCheckBox).Checked
-                    ConfigureColumn(e.Column + 1, m, ExportHelpers.GetFieldType(CStr(PreviewSheet().Columns(e.Column).Tag)), True)
+                    ConfigureColumn(e.Column + 1, m, ExportHelpers.GetFieldType(CStr(PreviewSheet.Columns(e.Column).Tag)), True)
                 End If
             End If
         End If

@@ -56,21 +56,21 @@ Namespace Charting
 
 		Private Sub ConfigureLayout()
 
-			Me.Height = 350 + HelpCommandButton.Height
+			Me.Height = 350 + btnCancel.Height
 			Me.Width = 900
 
 			OptionsFrame.Visible = False
 			OptionsPicture.Visible = False
-			FixedWidthFrame.Visible = False
-			DelimiterFrame.Visible = False
-			TablePanel.Visible = False
+			pnlFieldWidths.Visible = False
+			pnlDelimiter.Visible = False
+			pnlSheets.Visible = False
 			BrowsePanel.Visible = False
-			EncodingPanel.Visible = False
+			pnlEncoding.Visible = False
 			FileFormatFrame.Visible = False
-			VariableNamesFrame.Visible = False
+			pnlFirstLine.Visible = False
 			FixedByPositionFrame.Visible = False
 
-			VariableNamesFrame.Dock = System.Windows.Forms.DockStyle.Fill
+			pnlFirstLine.Dock = System.Windows.Forms.DockStyle.Fill
 
 			ImportSpreadPanel.Enabled = False
 
@@ -103,15 +103,15 @@ Namespace Charting
 				.Items = New String() {StringTable2.GetText(24269), StringTable2.GetText(45174), StringTable2.GetText(275737)}
 			End With
 
-			ImportSpread.Skin = AppContext.ChartFormFactory.ActiveForm.GridSpread.Skin
+			PreviewSpread.Skin = AppContext.ChartFormFactory.ActiveForm.GridSpread.Skin
 
-			With ImportSheet
-				.DefaultStyle.Font = ImportSpread.Font
+			With PreviewSheet
+				.DefaultStyle.Font = PreviewSpread.Font
 				.ColumnHeader.DefaultStyle.Renderer = _rowHeaderRenderer
 				.RowHeader.DefaultStyle.Renderer = _rowHeaderRenderer
 				.DefaultStyle.CellType = AppContext.ChartFormFactory.ActiveForm.ColumnCell
 				.Rows.Default.Height = DpiScaler.ScaleHeight(22)
-				.ColumnHeader.Rows(0).Font = New System.Drawing.Font(ImportSpread.Font, System.Drawing.FontStyle.Bold)
+				.ColumnHeader.Rows(0).Font = New System.Drawing.Font(PreviewSpread.Font, System.Drawing.FontStyle.Bold)
 				' Two frozen rows for the name check boxes and the column-type combo, plus
 				' MaxPreviewRows (50) data rows.
 				.RowCount = 52
@@ -129,7 +129,7 @@ Namespace Charting
 				.Rows(0).HorizontalAlignment = CellHorizontalAlignment.Center
 				.Rows(0).BackColor = System.Drawing.Color.LightYellow
 				.Rows(0).ForeColor = System.Drawing.Color.Black
-				.RowHeader.Cells(0, 0).Font = New System.Drawing.Font(ImportSpread.Font, _
+				.RowHeader.Cells(0, 0).Font = New System.Drawing.Font(PreviewSpread.Font, _
 																System.Drawing.FontStyle.Bold)
 				.RowHeader.Cells(0, 0).ForeColor = System.Drawing.Color.DarkGreen
 
@@ -137,7 +137,7 @@ Namespace Charting
 				comboType.EditorValue = EditorValue.Index
 				.Rows(1).BackColor = System.Drawing.Color.LightYellow
 				.Rows(1).HorizontalAlignment = CellHorizontalAlignment.Center
-				.RowHeader.Cells(1, 0).Font = New System.Drawing.Font(ImportSpread.Font, _
+				.RowHeader.Cells(1, 0).Font = New System.Drawing.Font(PreviewSpread.Font, _
 																System.Drawing.FontStyle.Bold)
 				.RowHeader.Cells(1, 0).ForeColor = System.Drawing.Color.DarkGreen
 			End With
@@ -149,50 +149,50 @@ Namespace Charting
 
 			FileFormatFrame.LabelText = StringTable2.GetText(275789) & FormatHelpers.FormatFileName(ImportInfo.Name(6), False) & StringTable2.GetText(275812)
 
-			VariableNamesFrame.LabelText = StringTable2.GetText(275789) & FormatHelpers.FormatFileName(ImportInfo.Name(6), False) & StringTable2.GetText(275845)
+			pnlFirstLine.LabelText = StringTable2.GetText(275789) & FormatHelpers.FormatFileName(ImportInfo.Name(6), False) & StringTable2.GetText(275845)
 
 			Select Case ImportInfo.Type
 				Case ValueModule._FileList.ASCII_Fixed, ValueModule._FileList.ASCII_Delimited
 					FileTypeFrame.LabelText = StringTable2.GetText(275880)
-					FixedWidthFrame.Visible = True
-					DelimiterFrame.Visible = True
-					VariableNamesFrame.Visible = True
+					pnlFieldWidths.Visible = True
+					pnlDelimiter.Visible = True
+					pnlFirstLine.Visible = True
 
-					DelimiterFrame.LabelText = StringTable2.GetText(275925)
+					pnlDelimiter.LabelText = StringTable2.GetText(275925)
 
 					FixedFormatTextBox.Text = ReportSettings.FixedTextFileFormat
 					FixedFormatNoteLabel.Text = StringTable2.GetText(275976)
-					OpenButton.Enabled = False
+					btnRefresh.Enabled = False
 
-					Me.Height += DpiScaler.ScaleHeight(200) + FixedWidthFrame.Height + DelimiterFrame.Height
+					Me.Height += DpiScaler.ScaleHeight(200) + pnlFieldWidths.Height + pnlDelimiter.Height
 
-					Me.AcceptButton = NextButton
+					Me.AcceptButton = btnNext
 
 					_firstDataRow = 1
 				Case ValueModule._FileList.ASCII_CSV
 					FileTypeFrame.LabelText = StringTable2.GetText(276434)
 
-					DelimiterFrame.Visible = True
-					VariableNamesFrame.Visible = True
+					pnlDelimiter.Visible = True
+					pnlFirstLine.Visible = True
 
-					DelimiterFrame.LabelText = StringTable2.GetText(276497)
-					Me.Height += DpiScaler.ScaleHeight(200) + DelimiterFrame.Height
-					Me.AcceptButton = NextButton
+					pnlDelimiter.LabelText = StringTable2.GetText(276497)
+					Me.Height += DpiScaler.ScaleHeight(200) + pnlDelimiter.Height
+					Me.AcceptButton = btnNext
 					_firstDataRow = 1
 
 				Case Else
 					FileFormatFrame.Visible = True
-					EncodingFrame.Visible = False
+					pnlEncoding.Visible = False
 					NoteFrame.Visible = False
 
 					FileTypeFrame.LabelText = StringTable2.GetText(276534)
 
 					If ImportInfo.HasTables Or ImportInfo.HasSheets Then
-						TablePanel.Visible = True
-						OkButton.Enabled = False ' until a table or sheet is available
+						pnlSheets.Visible = True
+						btnFinish.Enabled = False ' until a table or sheet is available
 
-						Me.AcceptButton = TableOkButton
-						TableListBox.ColumnWidth = CInt(TableListBox.ClientSize.Width / 4)
+						Me.AcceptButton = btnViewData
+						lstSheets.ColumnWidth = CInt(lstSheets.ClientSize.Width / 4)
 						If ImportInfo.HasTables Then
 							TableListLabel.Text = StringTable2.GetText(276595)
 							SheetCountBox.Visible = False
@@ -200,14 +200,14 @@ Namespace Charting
 
 							' The 35 is taken off before doubling, so a panel 135 high adds 200 to
 							' the form height.
-							TablePanel.Height -= 35
-							Me.Height += 2 * TablePanel.Height
+							pnlSheets.Height -= 35
+							Me.Height += 2 * pnlSheets.Height
 						Else
 							TableListLabel.Text = StringTable2.GetText(276662)
 							SheetCountBox.Visible = True
 							GraphsBox.Visible = True
 							' CInt rounds 1.6 times the panel height. A panel 100 high adds 160.
-							Me.Height = CInt(Me.Height + 1.6 * TablePanel.Height)
+							Me.Height = CInt(Me.Height + 1.6 * pnlSheets.Height)
 						End If
 
 					Else
@@ -218,7 +218,7 @@ Namespace Charting
 
 			If ImportInfo.NeedsEncoding Then
 				LoadComboItems()
-				EncodingPanel.Visible = True
+				pnlEncoding.Visible = True
 			End If
 
 			' This must come after the Select, because text file types change _firstDataRow to 1.
@@ -266,9 +266,9 @@ Namespace Charting
 				_dataRows = MathHelper.Min(_caretIndex, MaxPreviewRows)
 
 				For j = 1 To _caretIndex - 1
-					PreviewTextBox.Text &= lines(j) & StringTable2.GetText(175687)
+					DataFileTextBox.Text &= lines(j) & StringTable2.GetText(175687)
 				Next j
-				PreviewTextBox.Text &= lines(_caretIndex)
+				DataFileTextBox.Text &= lines(_caretIndex)
 
 				' Only delimited files get a guessed delimiter. CSV keeps DefaultCode from the
 				' form load.
@@ -277,35 +277,35 @@ Namespace Charting
 					' these checks decides the guess when a line holds several candidate
 					' delimiters.
 					If InStr(lines(_caretIndex), StringTable2.GetText(276737)) <> 0 Then
-						TabDelimiterOption.Checked = True
+						Delim3.Checked = True
 						ImportInfo.Delimiter = StringTable2.GetText(171779)
 					ElseIf InStr(lines(_caretIndex), ValueModule.DefaultCode) <> 0 Then
 						' When DefaultCode is the same text as the 76844 entry, the Alt option is
 						' checked instead of the Default one, although the delimiter stored is the
 						' same.
 						If ValueModule.DefaultCode = StringTable2.GetText(76844) Then
-							AltDelimiterOption.Checked = True
+							Delim1.Checked = True
 						Else
-							DefaultDelimiterOption.Checked = True
+							Delim0.Checked = True
 						End If
 						ImportInfo.Delimiter = ValueModule.DefaultCode
 					ElseIf InStr(lines(_caretIndex), StringTable2.GetText(37146)) <> 0 Then
-						DefaultDelimiterOption.Checked = True
+						Delim0.Checked = True
 						ImportInfo.Delimiter = StringTable2.GetText(37146)
 					ElseIf InStr(lines(_caretIndex), StringTable2.GetText(50052)) <> 0 Then
-						ThirdDelimiterOption.Checked = True
+						Delim4.Checked = True
 						ImportInfo.Delimiter = StringTable2.GetText(50052)
 					ElseIf InStr(lines(_caretIndex), StringTable2.GetText(76844)) <> 0 Then
-						AltDelimiterOption.Checked = True
+						Delim1.Checked = True
 						ImportInfo.Delimiter = StringTable2.GetText(76844)
 					Else
-						NoDelimiterOption.Checked = True
+						Delim2.Checked = True
 						ImportInfo.Delimiter = ""
 					End If
 				End If
 
 			Catch ex As Exception
-				PreviewTextBox.Text = StringTable2.GetText(276740)
+				DataFileTextBox.Text = StringTable2.GetText(276740)
 				' The cursor is reset before the modal message so the wait cursor does not stay up
 				' behind the box.
 				System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default

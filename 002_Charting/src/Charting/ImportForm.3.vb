@@ -43,7 +43,7 @@ Partial Friend NotInheritable Class ImportForm
 							ReDim _cellData(MaxPreviewRows, _columnCount)
 							_columnCount = 0
 							ImportData(ImportInfo.TablesImported(0), True)
-							pnlTables.Visible = False
+							pnlSheets.Visible = False
 						Else
 							' All selected tables are loaded before the buffer is sized once, and
 							' only then is their data imported.
@@ -73,8 +73,8 @@ Partial Friend NotInheritable Class ImportForm
 
 		' Clearing every Tag makes ApplyLayout treat each column as new and assign it a guessed
 		' default type.
-		For colIdx = 1 To GridPreview_Sheet1.ColumnCount
-			GridPreview_Sheet1.Columns(colIdx - 1).Tag = Nothing
+		For colIdx = 1 To PreviewSheet.ColumnCount
+			PreviewSheet.Columns(colIdx - 1).Tag = Nothing
 		Next colIdx
 
 		' After a failure the grid gets a one-column, one-row placeholder with a fixed column
@@ -102,19 +102,19 @@ Partial Friend NotInheritable Class ImportForm
 		Dim defaultColor As System.Drawing.Color = System.Drawing.Color.Empty
 
 		Try
-			With GridPreview_Sheet1
+			With PreviewSheet
 				If showPreview Then
 					.Rows(2).Locked = True
 					'Reset properties to defaults
-					GridPreview.SelectionBlockOptions = FarPoint.Win.Spread.SelectionBlockOptions.Cells Or FarPoint.Win.Spread.SelectionBlockOptions.Rows
+					PreviewSpread.SelectionBlockOptions = FarPoint.Win.Spread.SelectionBlockOptions.Cells Or FarPoint.Win.Spread.SelectionBlockOptions.Rows
 					.Rows(0, 1).Visible = True
 					.RowHeader.Columns(0).Width = 100
 					'Clear the preview data range
 					.ClearRange(2, 0, .RowCount, .ColumnCount, False)
 					'Select Cell A1
-					GridPreview_Sheet1.SetActiveCell(0, 0)
-					GridPreview_Sheet1.Models.Selection.AddSelection(-1, 0, -1, 1)
-					GridPreview.ShowActiveCell(FarPoint.Win.Spread.VerticalPosition.Top, FarPoint.Win.Spread.HorizontalPosition.Left)
+					PreviewSheet.SetActiveCell(0, 0)
+					PreviewSheet.Models.Selection.AddSelection(-1, 0, -1, 1)
+					PreviewSpread.ShowActiveCell(FarPoint.Win.Spread.VerticalPosition.Top, FarPoint.Win.Spread.HorizontalPosition.Left)
 
 					For col = 1 To .ColumnCount
 						Me.ConfigureColumn(col, CStr(.Columns(col - 1).Tag), False)
@@ -128,12 +128,12 @@ Partial Friend NotInheritable Class ImportForm
 							End If
 						Next row
 
-						.Columns(col - 1).Width = ExportHelpers.AutoFitColumnWidth(GridPreview_Sheet1, col, False, True, WidthPadding) + 15
+						.Columns(col - 1).Width = ExportHelpers.AutoFitColumnWidth(PreviewSheet, col, False, True, WidthPadding) + 15
 					Next col
 					SetUpVarGrid(0)
 					VarInfoSetUpGrid(0)
 				Else
-					GridPreview.SelectionBlockOptions = FarPoint.Win.Spread.SelectionBlockOptions.None
+					PreviewSpread.SelectionBlockOptions = FarPoint.Win.Spread.SelectionBlockOptions.None
 					.ClearSelection()
 					.ColumnCount = _columnCount
 					' _variables is grown so that every grid column has a variable entry. Existing
@@ -142,8 +142,8 @@ Partial Friend NotInheritable Class ImportForm
 					.Rows(0, 1).Visible = False
 					.RowHeader.Columns(0).Width = 40
 					.ClearRange(2, 0, .RowCount, .ColumnCount, False)
-					GridPreview_Sheet1.SetActiveCell(2, 0)
-					GridPreview.ShowActiveCell(FarPoint.Win.Spread.VerticalPosition.Top, FarPoint.Win.Spread.HorizontalPosition.Left)
+					PreviewSheet.SetActiveCell(2, 0)
+					PreviewSpread.ShowActiveCell(FarPoint.Win.Spread.VerticalPosition.Top, FarPoint.Win.Spread.HorizontalPosition.Left)
 
 					For col = 1 To .ColumnCount
 						.Columns(col - 1).Visible = True
@@ -240,7 +240,7 @@ Partial Friend NotInheritable Class ImportForm
 							Next row
 						End If
 
-						.Columns(col - 1).Width = ExportHelpers.AutoFitColumnWidth(GridPreview_Sheet1, col, False, False, WidthPadding) + 6
+						.Columns(col - 1).Width = ExportHelpers.AutoFitColumnWidth(PreviewSheet, col, False, False, WidthPadding) + 6
 					Next col
 				End If
 			End With
@@ -252,7 +252,7 @@ Partial Friend NotInheritable Class ImportForm
 	Private Sub ConfigureColumn(ByVal idx As Integer, ByVal importflag As Boolean, ByVal per As ValueModule.DataKind, ByVal changeWidth As Boolean)
 		Dim row As Integer
 
-		With GridPreview_Sheet1
+		With PreviewSheet
 			' The Tag holds the import flag, a separator and the data kind as an integer.
 			' ApplyLayout reads it back with CStr.
 			.Columns(idx - 1).Tag = CStr(importflag) & StringTable2.GetText(272517) & CStr(CInt(per))
@@ -293,7 +293,7 @@ Partial Friend NotInheritable Class ImportForm
 						.SetValue(row + 2 - 1, idx - 1, SpreadHelpers.ConvertValueByKind(_cellData(row, idx), per))
 					End If
 				Next row
-				.Columns(idx - 1).Width = ExportHelpers.AutoFitColumnWidth(GridPreview_Sheet1, idx, False, True, WidthPadding) + 15
+				.Columns(idx - 1).Width = ExportHelpers.AutoFitColumnWidth(PreviewSheet, idx, False, True, WidthPadding) + 15
 			End If
 		End With
 	End Sub

@@ -3,7 +3,7 @@ Namespace Charting
 Partial Friend NotInheritable Class ImportForm
     Inherits System.Windows.Forms.Form
 
-    Private Sub AddSelectedColumns(ByVal d As Object, ByVal e As System.EventArgs)
+    Private Sub AddSelectedColumns(ByVal d As Object, ByVal e As System.EventArgs) Handles RowHeaderButton.Click, Button_DoNotImportSelection.Click
         Dim r As Boolean, stC As Integer, enC As Integer
         ' The same handler serves more than one button; r is True only when RowHeaderButton raised
         ' the event.
@@ -24,7 +24,7 @@ Partial Friend NotInheritable Class ImportForm
         End With
     End Sub
 
-    Private Sub OnDelimiterChanged(ByVal d As Object, ByVal e As System.EventArgs)
+    Private Sub OnDelimiterChanged(ByVal d As Object, ByVal e As System.EventArgs) Handles Delim0.CheckedChanged, Delim1.CheckedChanged, Delim2.CheckedChanged, Delim3.CheckedChanged, Delim4.CheckedChanged, Delim5.CheckedChanged
 
         ' Delimiter changes are ignored until _isGridEditable is set.
         If _isGridEditable Then
@@ -55,18 +55,18 @@ Partial Friend NotInheritable Class ImportForm
     End Sub
 
 
-    Private Sub OnTableSelectionChanged(ByVal d As Object, ByVal e As System.EventArgs)
+    Private Sub OnTableSelectionChanged(ByVal d As Object, ByVal e As System.EventArgs) Handles lstSheets.SelectedIndexChanged
         If _isGridEditable Then
             _hasPendingChanges = True
-            ReloadButton.Enabled = True
+            btnViewData.Enabled = True
         End If
 
         ' With nothing selected the count is 0 and the ReDim below gives an empty array.
-        ImportInfo.NumTablesImported = TablesList.SelectedIndices.Count
+        ImportInfo.NumTablesImported = lstSheets.SelectedIndices.Count
         ReDim ImportInfo.TablesImportedName(ImportInfo.NumTablesImported - 1)
         Dim i2, i As Integer
         For i = 1 To ImportInfo.NumTablesImported
-            i2 = TablesList.SelectedIndices(i - 1)
+            i2 = lstSheets.SelectedIndices(i - 1)
             ' _importColumnIndexes is read one-based and holds one-based positions into the
             ' zero-based _tableNames. If list item 0 maps to 3, the name is _tableNames(2).
             ImportInfo.TablesImportedName(i - 1) = _tableNames(_importColumnIndexes(i2 + 1) - 1)
@@ -106,7 +106,7 @@ Partial Friend NotInheritable Class ImportForm
                     ' if Focus fails.
                     If keyData = (Keys.Shift Or Keys.Tab) Then
                         Dim Success As Boolean
-                        Success = PreviewBackControl.Focus
+                        Success = DataFileTextBox.Focus
                         Return True
                     End If
                     If keyData = Keys.Tab Then
@@ -119,12 +119,12 @@ Partial Friend NotInheritable Class ImportForm
             Else
                 If keyData = (Keys.Shift Or Keys.Tab) Then
                     Dim Success As Boolean
-                    Success = BackControl.Focus
+                    Success = btnBack.Focus
                     Return True
                 End If
                 If keyData = Keys.Tab Then
                     Dim Success As Boolean
-                    Success = NextControl.Focus
+                    Success = btnNext.Focus
                     Return True
                 End If
                 Return MyBase.ProcessCmdKey(msg, keyData)

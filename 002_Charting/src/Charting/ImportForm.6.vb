@@ -363,7 +363,7 @@ Partial Friend NotInheritable Class ImportForm
 						StatTransferNative.GetMemberName(envHandle, itemIndex, messageText)
 						_tableNames(itemIndex) = LineParser.CleanText(messageText)
 					Next
-					SheetListBox().SelectionMode = SelectionMode.One
+					lstSheets.SelectionMode = SelectionMode.One
 					listCount = _pageIndex
 				Else
 					ImportInfo.HasTables = False
@@ -382,7 +382,7 @@ Partial Friend NotInheritable Class ImportForm
 						StatTransferNative.GetWksPageName(envHandle, itemIndex, messageText)
 						_tableNames(itemIndex) = LineParser.CleanText(messageText)
 					Next
-					SheetListBox().SelectionMode = SelectionMode.MultiExtended
+					lstSheets.SelectionMode = SelectionMode.MultiExtended
 					listCount = _selectedColumnIndex
 				Else
 					ImportInfo.HasSheets = False
@@ -414,7 +414,7 @@ Partial Friend NotInheritable Class ImportForm
 					' its source. If only sheets 1 and 3 hold rows, entries 1 and 2 map to 1 and
 					' 3.
 					_importColumnIndexes(_lookupCount) = itemIndex
-					SheetListBox().Items.Add(_tableNames(itemIndex - 1))
+					lstSheets.Items.Add(_tableNames(itemIndex - 1))
 				End If
 
 			Next

@@ -12,92 +12,101 @@ Namespace Charting
             Dim FpButton3 As FarPoint.Win.Spread.CellType.EnhancedColumnHeaderRenderer = New FarPoint.Win.Spread.CellType.EnhancedColumnHeaderRenderer()
             Dim FpButton1 As FarPoint.Win.Spread.CellType.EnhancedColumnHeaderRenderer = New FarPoint.Win.Spread.CellType.EnhancedColumnHeaderRenderer()
             Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(ImportForm))
-            Me.ButtonSelectNone = New RENLEVO1.ButtonNC()
-            Me.ButtonSelectAll = New RENLEVO1.ButtonNC()
-            Me.PanelFormBack = New RENLEVO1.PanelFormBack()
+            Me.btnNext = New RENLEVO1.ButtonNC()
+            Me.btnCancel = New RENLEVO1.ButtonNC()
+            Me.pnlFormBack = New RENLEVO1.PanelFormBack()
             Me.PanelBlueBorder2 = New RENLEVO1.PanelBlueBorder()
-            Me.PanelLabelTop2 = New RENLEVO1.PanelLabelTop()
-            Me.PanelHeadingUnderlineTop1 = New RENLEVO1.PanelHeadingUnderlineTop()
+            Me.pnlInstructions = New RENLEVO1.PanelLabelTop()
+            Me.pnlFirstLine = New RENLEVO1.PanelHeadingUnderlineTop()
             Me.TableLayoutPanel1 = New System.Windows.Forms.TableLayoutPanel()
-            Me.PanelVariance = New RENLEVO1.PanelNC()
-            Me.Label4 = New RENLEVO1.LabelNC()
-            Me.Label2 = New RENLEVO1.LabelNC()
-            Me.ComboBoxVariance = New RENLEVO1.ComboBoxNC()
-            Me.Label14 = New RENLEVO1.LabelNC()
-            Me.PanelBlueBorder3 = New RENLEVO1.PanelBlueBorder()
+            Me.pnlEncoding = New RENLEVO1.PanelNC()
+            Me.LabelNC1 = New RENLEVO1.LabelNC()
+            Me.lblEncodingWarning = New RENLEVO1.LabelNC()
+            Me.EncodingComboBox = New RENLEVO1.ComboBoxNC()
+            Me.NoteFrame = New RENLEVO1.LabelNC()
+            Me.ImportSpreadPanel = New RENLEVO1.PanelBlueBorder()
             Me.PreviewSpread = New FarPoint.Win.Spread.FpSpread()
-            Me.PreviewSpread_Sheet1 = New FarPoint.Win.Spread.SheetView()
-            Me.Panel1 = New RENLEVO1.PanelNC()
-            Me.ButtonViewOptions = New RENLEVO1.ButtonNC()
-            Me.ButtonSortAscending = New RENLEVO1.ButtonNC()
-            Me.CheckBoxShowRedOnly = New RENLEVO1.CheckBoxNC()
-            Me.PanelNC1 = New RENLEVO1.PanelNC()
+            Me.PreviewSheet = New FarPoint.Win.Spread.SheetView()
+            Me.pnlSelectColumns = New RENLEVO1.PanelNC()
+            Me.RowHeaderButton = New RENLEVO1.ButtonNC()
+            Me.Button_DoNotImportSelection = New RENLEVO1.ButtonNC()
+            Me.cbShowAllCol = New RENLEVO1.CheckBoxNC()
+            Me.pnlColumnNames = New RENLEVO1.PanelHeadingUnderlineTop()
             Me.Label11 = New RENLEVO1.LabelNC()
             Me.ButtonCopyOutputToOtherApp = New RENLEVO1.ButtonNC()
             Me.PanelProgressBar = New RENLEVO1.PanelNC()
             Me.ProgressBar1 = New System.Windows.Forms.ProgressBar()
             Me.Label10 = New RENLEVO1.LabelNC()
-            Me.PanelHeadingUnderlineTop4 = New RENLEVO1.PanelHeadingUnderlineTop()
-            Me.PanelBlueBorder6 = New RENLEVO1.PanelBlueBorder()
-            Me.RichTextBoxInterpretation = New System.Windows.Forms.RichTextBox()
-            Me.PanelInterpretationPicture = New RENLEVO1.PanelNC()
-            Me.PictureBox1 = New System.Windows.Forms.PictureBox()
-            Me.PanelMethod = New RENLEVO1.PanelNC()
-            Me.Label8 = New RENLEVO1.LabelNC()
-            Me.ListBoxMethods = New RENLEVO1.ListBoxNC()
-            Me.ButtonExportResults = New RENLEVO1.ButtonNC()
-            Me.ButtonHelp = New RENLEVO1.ButtonNC()
-            Me.LabelValidationMessage4 = New RENLEVO1.LabelNC()
-            Me.PanelHeadingUnderlineTop6 = New RENLEVO1.PanelHeadingUnderlineTop()
+            Me.pnlPreview = New RENLEVO1.PanelHeadingUnderlineTop()
+            Me.PanelBlueBorder1 = New RENLEVO1.PanelBlueBorder()
+            Me.DataFileTextBox = New System.Windows.Forms.RichTextBox()
+            Me.LineNumberPanel = New RENLEVO1.PanelNC()
+            Me.LineNumberPicture = New System.Windows.Forms.PictureBox()
+            Me.pnlSheets = New RENLEVO1.PanelNC()
+            Me.TableListLabel = New RENLEVO1.LabelNC()
+            Me.lstSheets = New RENLEVO1.ListBoxNC()
+            Me.btnSelectAll = New RENLEVO1.ButtonNC()
+            Me.btnViewData = New RENLEVO1.ButtonNC()
+            Me.SheetCountBox = New RENLEVO1.LabelNC()
+            Me.pnlTextOptions = New RENLEVO1.PanelHeadingUnderlineTop()
             Me.ComboBoxNumberOfComparisonTests2 = New RENLEVO1.ComboBoxNC()
             Me.ComboBoxNumberOfComparisonTests1 = New RENLEVO1.ComboBoxNC()
             Me.Label9 = New RENLEVO1.LabelNC()
             Me.Label13 = New RENLEVO1.LabelNC()
-            Me.PanelNC2 = New RENLEVO1.PanelNC()
-            Me.LabelValidationMessage3 = New RENLEVO1.LabelNC()
+            Me.pnlFieldWidths = New RENLEVO1.PanelNC()
+            Me.FixedFormatNoteLabel = New RENLEVO1.LabelNC()
             Me.Label3 = New RENLEVO1.LabelNC()
-            Me.ButtonRun = New RENLEVO1.ButtonNC()
-            Me.TextBoxNC1 = New RENLEVO1.TextBoxNC()
-            Me.PanelNC3 = New RENLEVO1.PanelNC()
+            Me.btnRefresh = New RENLEVO1.ButtonNC()
+            Me.FixedFormatTextBox = New RENLEVO1.TextBoxNC()
+            Me.pnlDelimiter = New RENLEVO1.PanelHeadingUnderlineTop()
             Me.Label1 = New RENLEVO1.LabelNC()
-            Me.RadioButton4 = New RENLEVO1.RadioButtonNC()
-            Me.RadioButtonDisplayRanks = New RENLEVO1.RadioButtonNC()
-            Me.RadioButton1 = New RENLEVO1.RadioButtonNC()
-            Me.RadioButton3 = New RENLEVO1.RadioButtonNC()
-            Me.TextBoxGroup2Name = New RENLEVO1.TextBoxNC()
-            Me.RadioButton6 = New RENLEVO1.RadioButtonNC()
-            Me.RadioButton5 = New RENLEVO1.RadioButtonNC()
-            Me.PanelNC4 = New RENLEVO1.PanelNC()
+            Me.Delim4 = New RENLEVO1.RadioButtonNC()
+            Me.Delim1 = New RENLEVO1.RadioButtonNC()
+            Me.Delim0 = New RENLEVO1.RadioButtonNC()
+            Me.Delim3 = New RENLEVO1.RadioButtonNC()
+            Me.DelimOtherText = New RENLEVO1.TextBoxNC()
+            Me.Delim2 = New RENLEVO1.RadioButtonNC()
+            Me.Delim5 = New RENLEVO1.RadioButtonNC()
+            Me.FileTypeFrame = New RENLEVO1.PanelHeadingUnderlineTop()
             Me.Label5 = New RENLEVO1.LabelNC()
             Me.RadioButtonDisplayData = New RENLEVO1.RadioButtonNC()
             Me.RadioButton2 = New RENLEVO1.RadioButtonNC()
             Me.Label6 = New RENLEVO1.LabelNC()
             Me.Label7 = New RENLEVO1.LabelNC()
-            Me.PanelNC5 = New RENLEVO1.PanelNC()
-            Me.ButtonClose = New RENLEVO1.ButtonNC()
-            Me.ButtonReset = New RENLEVO1.ButtonNC()
-            Me.PanelFormBack.SuspendLayout()
+            Me.pnlOptions = New RENLEVO1.PanelNC()
+            Me.btnBack = New RENLEVO1.ButtonNC()
+            Me.btnFinish = New RENLEVO1.ButtonNC()
+            Me.pnlDataTypes = New RENLEVO1.PanelNC()
+            Me.pnlMissingCodes = New RENLEVO1.PanelNC()
+            Me.pnlLabelOptions = New RENLEVO1.PanelNC()
+            Me.OptionsFrame = New RENLEVO1.PanelNC()
+            Me.BrowsePanel = New RENLEVO1.PanelNC()
+            Me.FixedByPositionFrame = New RENLEVO1.PanelNC()
+            Me.FileFormatFrame = New RENLEVO1.PanelHeadingUnderlineTop()
+            Me.OptionsPicture = New System.Windows.Forms.PictureBox()
+            Me.GraphsBox = New RENLEVO1.LabelNC()
+            Me.pnlFormBack.SuspendLayout()
             Me.PanelBlueBorder2.SuspendLayout()
-            Me.PanelLabelTop2.SuspendLayout()
-            Me.PanelHeadingUnderlineTop1.SuspendLayout()
+            Me.pnlInstructions.SuspendLayout()
+            Me.pnlFirstLine.SuspendLayout()
             Me.TableLayoutPanel1.SuspendLayout()
-            Me.PanelVariance.SuspendLayout()
-            Me.PanelBlueBorder3.SuspendLayout()
+            Me.pnlEncoding.SuspendLayout()
+            Me.ImportSpreadPanel.SuspendLayout()
             CType(Me.PreviewSpread, System.ComponentModel.ISupportInitialize).BeginInit()
-            CType(Me.PreviewSpread_Sheet1, System.ComponentModel.ISupportInitialize).BeginInit()
-            Me.Panel1.SuspendLayout()
-            Me.PanelNC1.SuspendLayout()
+            CType(Me.PreviewSheet, System.ComponentModel.ISupportInitialize).BeginInit()
+            Me.pnlSelectColumns.SuspendLayout()
+            Me.pnlColumnNames.SuspendLayout()
             Me.PanelProgressBar.SuspendLayout()
-            Me.PanelHeadingUnderlineTop4.SuspendLayout()
-            Me.PanelBlueBorder6.SuspendLayout()
-            Me.PanelInterpretationPicture.SuspendLayout()
-            CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).BeginInit()
-            Me.PanelMethod.SuspendLayout()
-            Me.PanelHeadingUnderlineTop6.SuspendLayout()
-            Me.PanelNC2.SuspendLayout()
-            Me.PanelNC3.SuspendLayout()
-            Me.PanelNC4.SuspendLayout()
-            Me.PanelNC5.SuspendLayout()
+            Me.pnlPreview.SuspendLayout()
+            Me.PanelBlueBorder1.SuspendLayout()
+            Me.LineNumberPanel.SuspendLayout()
+            CType(Me.LineNumberPicture, System.ComponentModel.ISupportInitialize).BeginInit()
+            Me.pnlSheets.SuspendLayout()
+            Me.pnlTextOptions.SuspendLayout()
+            Me.pnlFieldWidths.SuspendLayout()
+            Me.pnlDelimiter.SuspendLayout()
+            Me.FileTypeFrame.SuspendLayout()
+            Me.pnlOptions.SuspendLayout()
             Me.SuspendLayout()
             '
             'FpButton2
@@ -126,86 +135,86 @@ Namespace Charting
             FpButton1.TextRotationAngle = 0.0R
             FpButton1.WordWrap = False
             '
-            'ButtonSelectNone
+            'btnNext
             '
-            Me.ButtonSelectNone.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-            Me.ButtonSelectNone.Location = New System.Drawing.Point(470, 5)
-            Me.ButtonSelectNone.Margin = New System.Windows.Forms.Padding(5)
-            Me.ButtonSelectNone.Name = StringTable2.GetText(272595)
-            Me.ButtonSelectNone.Size = New System.Drawing.Size(100, 35)
-            Me.ButtonSelectNone.TabIndex = 20
-            Me.ButtonSelectNone.Text = StringTable2.GetText(272610)
-            Me.ButtonSelectNone.UseVisualStyleBackColor = True
+            Me.btnNext.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+            Me.btnNext.Location = New System.Drawing.Point(470, 5)
+            Me.btnNext.Margin = New System.Windows.Forms.Padding(5)
+            Me.btnNext.Name = StringTable2.GetText(272595)
+            Me.btnNext.Size = New System.Drawing.Size(100, 35)
+            Me.btnNext.TabIndex = 20
+            Me.btnNext.Text = StringTable2.GetText(272610)
+            Me.btnNext.UseVisualStyleBackColor = True
             '
-            'ButtonSelectAll
+            'btnCancel
             '
-            Me.ButtonSelectAll.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-            Me.ButtonSelectAll.DialogResult = System.Windows.Forms.DialogResult.Cancel
-            Me.ButtonSelectAll.Location = New System.Drawing.Point(260, 5)
-            Me.ButtonSelectAll.Margin = New System.Windows.Forms.Padding(5)
-            Me.ButtonSelectAll.Name = StringTable2.GetText(5452)
-            Me.ButtonSelectAll.Size = New System.Drawing.Size(100, 35)
-            Me.ButtonSelectAll.TabIndex = 18
-            Me.ButtonSelectAll.Text = StringTable2.GetText(44143)
-            Me.ButtonSelectAll.UseVisualStyleBackColor = True
+            Me.btnCancel.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+            Me.btnCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
+            Me.btnCancel.Location = New System.Drawing.Point(260, 5)
+            Me.btnCancel.Margin = New System.Windows.Forms.Padding(5)
+            Me.btnCancel.Name = StringTable2.GetText(5452)
+            Me.btnCancel.Size = New System.Drawing.Size(100, 35)
+            Me.btnCancel.TabIndex = 18
+            Me.btnCancel.Text = StringTable2.GetText(44143)
+            Me.btnCancel.UseVisualStyleBackColor = True
             '
-            'PanelFormBack
+            'pnlFormBack
             '
-            Me.PanelFormBack.Controls.Add(Me.PanelBlueBorder2)
-            Me.PanelFormBack.Controls.Add(Me.PanelNC5)
-            Me.PanelFormBack.Location = New System.Drawing.Point(0, 0)
-            Me.PanelFormBack.Name = StringTable2.GetText(182)
-            Me.PanelFormBack.Padding = New System.Windows.Forms.Padding(5, 5, 5, 0)
-            Me.PanelFormBack.Size = New System.Drawing.Size(685, 1564)
-            Me.PanelFormBack.TabIndex = 109
+            Me.pnlFormBack.Controls.Add(Me.PanelBlueBorder2)
+            Me.pnlFormBack.Controls.Add(Me.pnlOptions)
+            Me.pnlFormBack.Location = New System.Drawing.Point(0, 0)
+            Me.pnlFormBack.Name = StringTable2.GetText(182)
+            Me.pnlFormBack.Padding = New System.Windows.Forms.Padding(5, 5, 5, 0)
+            Me.pnlFormBack.Size = New System.Drawing.Size(685, 1564)
+            Me.pnlFormBack.TabIndex = 109
             '
             'PanelBlueBorder2
             '
-            Me.PanelBlueBorder2.Controls.Add(Me.PanelLabelTop2)
+            Me.PanelBlueBorder2.Controls.Add(Me.pnlInstructions)
             Me.PanelBlueBorder2.Location = New System.Drawing.Point(5, 5)
             Me.PanelBlueBorder2.Name = StringTable2.GetText(211)
             Me.PanelBlueBorder2.Padding = New System.Windows.Forms.Padding(1)
             Me.PanelBlueBorder2.Size = New System.Drawing.Size(675, 1514)
             Me.PanelBlueBorder2.TabIndex = 1
             '
-            'PanelLabelTop2
+            'pnlInstructions
             '
-            Me.PanelLabelTop2.Controls.Add(Me.PanelHeadingUnderlineTop1)
-            Me.PanelLabelTop2.Controls.Add(Me.PanelProgressBar)
-            Me.PanelLabelTop2.Controls.Add(Me.PanelHeadingUnderlineTop4)
-            Me.PanelLabelTop2.Controls.Add(Me.PanelMethod)
-            Me.PanelLabelTop2.Controls.Add(Me.PanelHeadingUnderlineTop6)
-            Me.PanelLabelTop2.Controls.Add(Me.PanelNC2)
-            Me.PanelLabelTop2.Controls.Add(Me.PanelNC3)
-            Me.PanelLabelTop2.Controls.Add(Me.PanelNC4)
-            Me.PanelLabelTop2.LabelText = StringTable2.GetText(172407)
-            Me.PanelLabelTop2.Location = New System.Drawing.Point(1, 1)
-            Me.PanelLabelTop2.Name = StringTable2.GetText(172422)
-            Me.PanelLabelTop2.Padding = New System.Windows.Forms.Padding(10, 0, 10, 10)
-            Me.PanelLabelTop2.Size = New System.Drawing.Size(673, 1512)
-            Me.PanelLabelTop2.TabIndex = 0
+            Me.pnlInstructions.Controls.Add(Me.pnlFirstLine)
+            Me.pnlInstructions.Controls.Add(Me.PanelProgressBar)
+            Me.pnlInstructions.Controls.Add(Me.pnlPreview)
+            Me.pnlInstructions.Controls.Add(Me.pnlSheets)
+            Me.pnlInstructions.Controls.Add(Me.pnlTextOptions)
+            Me.pnlInstructions.Controls.Add(Me.pnlFieldWidths)
+            Me.pnlInstructions.Controls.Add(Me.pnlDelimiter)
+            Me.pnlInstructions.Controls.Add(Me.FileTypeFrame)
+            Me.pnlInstructions.LabelText = StringTable2.GetText(172407)
+            Me.pnlInstructions.Location = New System.Drawing.Point(1, 1)
+            Me.pnlInstructions.Name = StringTable2.GetText(172422)
+            Me.pnlInstructions.Padding = New System.Windows.Forms.Padding(10, 0, 10, 10)
+            Me.pnlInstructions.Size = New System.Drawing.Size(673, 1512)
+            Me.pnlInstructions.TabIndex = 0
             '
-            'PanelHeadingUnderlineTop1
+            'pnlFirstLine
             '
-            Me.PanelHeadingUnderlineTop1.BackColor = System.Drawing.Color.Transparent
-            Me.PanelHeadingUnderlineTop1.Controls.Add(Me.TableLayoutPanel1)
-            Me.PanelHeadingUnderlineTop1.Dock = System.Windows.Forms.DockStyle.Fill
-            Me.PanelHeadingUnderlineTop1.LabelText = StringTable2.GetText(272625)
-            Me.PanelHeadingUnderlineTop1.Location = New System.Drawing.Point(11, 1011)
-            Me.PanelHeadingUnderlineTop1.Name = StringTable2.GetText(272700)
-            Me.PanelHeadingUnderlineTop1.Padding = New System.Windows.Forms.Padding(7, 5, 7, 0)
-            Me.PanelHeadingUnderlineTop1.Size = New System.Drawing.Size(651, 490)
-            Me.PanelHeadingUnderlineTop1.TabIndex = 7
+            Me.pnlFirstLine.BackColor = System.Drawing.Color.Transparent
+            Me.pnlFirstLine.Controls.Add(Me.TableLayoutPanel1)
+            Me.pnlFirstLine.Dock = System.Windows.Forms.DockStyle.Fill
+            Me.pnlFirstLine.LabelText = StringTable2.GetText(272625)
+            Me.pnlFirstLine.Location = New System.Drawing.Point(11, 1011)
+            Me.pnlFirstLine.Name = StringTable2.GetText(272700)
+            Me.pnlFirstLine.Padding = New System.Windows.Forms.Padding(7, 5, 7, 0)
+            Me.pnlFirstLine.Size = New System.Drawing.Size(651, 490)
+            Me.pnlFirstLine.TabIndex = 7
             '
             'TableLayoutPanel1
             '
             Me.TableLayoutPanel1.ColumnCount = 1
             Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
-            Me.TableLayoutPanel1.Controls.Add(Me.PanelVariance, 0, 2)
-            Me.TableLayoutPanel1.Controls.Add(Me.Label14, 0, 4)
-            Me.TableLayoutPanel1.Controls.Add(Me.PanelBlueBorder3, 0, 1)
-            Me.TableLayoutPanel1.Controls.Add(Me.Panel1, 0, 3)
-            Me.TableLayoutPanel1.Controls.Add(Me.PanelNC1, 0, 0)
+            Me.TableLayoutPanel1.Controls.Add(Me.pnlEncoding, 0, 2)
+            Me.TableLayoutPanel1.Controls.Add(Me.NoteFrame, 0, 4)
+            Me.TableLayoutPanel1.Controls.Add(Me.ImportSpreadPanel, 0, 1)
+            Me.TableLayoutPanel1.Controls.Add(Me.pnlSelectColumns, 0, 3)
+            Me.TableLayoutPanel1.Controls.Add(Me.pnlColumnNames, 0, 0)
             Me.TableLayoutPanel1.Dock = System.Windows.Forms.DockStyle.Fill
             Me.TableLayoutPanel1.Location = New System.Drawing.Point(8, 24)
             Me.TableLayoutPanel1.Name = StringTable2.GetText(146965)
@@ -218,71 +227,71 @@ Namespace Charting
             Me.TableLayoutPanel1.Size = New System.Drawing.Size(635, 465)
             Me.TableLayoutPanel1.TabIndex = 6
             '
-            'PanelVariance
+            'pnlEncoding
             '
-            Me.PanelVariance.AutoSize = True
-            Me.PanelVariance.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
-            Me.PanelVariance.Controls.Add(Me.Label4)
-            Me.PanelVariance.Controls.Add(Me.Label2)
-            Me.PanelVariance.Controls.Add(Me.ComboBoxVariance)
-            Me.PanelVariance.Dock = System.Windows.Forms.DockStyle.Bottom
-            Me.PanelVariance.Location = New System.Drawing.Point(3, 281)
-            Me.PanelVariance.Name = StringTable2.GetText(272729)
-            Me.PanelVariance.Size = New System.Drawing.Size(629, 28)
-            Me.PanelVariance.TabIndex = 22
+            Me.pnlEncoding.AutoSize = True
+            Me.pnlEncoding.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
+            Me.pnlEncoding.Controls.Add(Me.LabelNC1)
+            Me.pnlEncoding.Controls.Add(Me.lblEncodingWarning)
+            Me.pnlEncoding.Controls.Add(Me.EncodingComboBox)
+            Me.pnlEncoding.Dock = System.Windows.Forms.DockStyle.Bottom
+            Me.pnlEncoding.Location = New System.Drawing.Point(3, 281)
+            Me.pnlEncoding.Name = StringTable2.GetText(272729)
+            Me.pnlEncoding.Size = New System.Drawing.Size(629, 28)
+            Me.pnlEncoding.TabIndex = 22
             '
-            'Label4
+            'LabelNC1
             '
-            Me.Label4.AutoSize = True
-            Me.Label4.Location = New System.Drawing.Point(-2, 7)
-            Me.Label4.Name = StringTable2.GetText(500)
-            Me.Label4.Size = New System.Drawing.Size(132, 16)
-            Me.Label4.TabIndex = 110
-            Me.Label4.Text = StringTable2.GetText(272752)
+            Me.LabelNC1.AutoSize = True
+            Me.LabelNC1.Location = New System.Drawing.Point(-2, 7)
+            Me.LabelNC1.Name = StringTable2.GetText(500)
+            Me.LabelNC1.Size = New System.Drawing.Size(132, 16)
+            Me.LabelNC1.TabIndex = 110
+            Me.LabelNC1.Text = StringTable2.GetText(272752)
             '
-            'Label2
+            'lblEncodingWarning
             '
-            Me.Label2.AutoSize = True
-            Me.Label2.ForeColor = System.Drawing.Color.Red
-            Me.Label2.Location = New System.Drawing.Point(435, 7)
-            Me.Label2.Name = StringTable2.GetText(272795)
-            Me.Label2.Size = New System.Drawing.Size(152, 16)
-            Me.Label2.TabIndex = 109
-            Me.Label2.Text = StringTable2.GetText(272836)
-            Me.Label2.Visible = False
+            Me.lblEncodingWarning.AutoSize = True
+            Me.lblEncodingWarning.ForeColor = System.Drawing.Color.Red
+            Me.lblEncodingWarning.Location = New System.Drawing.Point(435, 7)
+            Me.lblEncodingWarning.Name = StringTable2.GetText(272795)
+            Me.lblEncodingWarning.Size = New System.Drawing.Size(152, 16)
+            Me.lblEncodingWarning.TabIndex = 109
+            Me.lblEncodingWarning.Text = StringTable2.GetText(272836)
+            Me.lblEncodingWarning.Visible = False
             '
-            'ComboBoxVariance
+            'EncodingComboBox
             '
-            Me.ComboBoxVariance.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-            Me.ComboBoxVariance.FormattingEnabled = True
-            Me.ComboBoxVariance.Location = New System.Drawing.Point(136, 4)
-            Me.ComboBoxVariance.Margin = New System.Windows.Forms.Padding(3, 3, 3, 0)
-            Me.ComboBoxVariance.MaxDropDownItems = 16
-            Me.ComboBoxVariance.Name = StringTable2.GetText(272885)
-            Me.ComboBoxVariance.Size = New System.Drawing.Size(279, 24)
-            Me.ComboBoxVariance.TabIndex = 2
+            Me.EncodingComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+            Me.EncodingComboBox.FormattingEnabled = True
+            Me.EncodingComboBox.Location = New System.Drawing.Point(136, 4)
+            Me.EncodingComboBox.Margin = New System.Windows.Forms.Padding(3, 3, 3, 0)
+            Me.EncodingComboBox.MaxDropDownItems = 16
+            Me.EncodingComboBox.Name = StringTable2.GetText(272885)
+            Me.EncodingComboBox.Size = New System.Drawing.Size(279, 24)
+            Me.EncodingComboBox.TabIndex = 2
             '
-            'Label14
+            'NoteFrame
             '
-            Me.Label14.AutoSize = True
-            Me.Label14.Dock = System.Windows.Forms.DockStyle.Top
-            Me.Label14.Location = New System.Drawing.Point(0, 350)
-            Me.Label14.Margin = New System.Windows.Forms.Padding(0)
-            Me.Label14.Name = StringTable2.GetText(272914)
-            Me.Label14.Padding = New System.Windows.Forms.Padding(0, 0, 0, 3)
-            Me.Label14.Size = New System.Drawing.Size(635, 115)
-            Me.Label14.TabIndex = 14
-            Me.Label14.Text = resources.GetString(StringTable2.GetText(272959))
+            Me.NoteFrame.AutoSize = True
+            Me.NoteFrame.Dock = System.Windows.Forms.DockStyle.Top
+            Me.NoteFrame.Location = New System.Drawing.Point(0, 350)
+            Me.NoteFrame.Margin = New System.Windows.Forms.Padding(0)
+            Me.NoteFrame.Name = StringTable2.GetText(272914)
+            Me.NoteFrame.Padding = New System.Windows.Forms.Padding(0, 0, 0, 3)
+            Me.NoteFrame.Size = New System.Drawing.Size(635, 115)
+            Me.NoteFrame.TabIndex = 14
+            Me.NoteFrame.Text = resources.GetString(StringTable2.GetText(272959))
             '
-            'PanelBlueBorder3
+            'ImportSpreadPanel
             '
-            Me.PanelBlueBorder3.Controls.Add(Me.PreviewSpread)
-            Me.PanelBlueBorder3.Location = New System.Drawing.Point(4, 29)
-            Me.PanelBlueBorder3.Margin = New System.Windows.Forms.Padding(4, 0, 0, 0)
-            Me.PanelBlueBorder3.Name = StringTable2.GetText(43652)
-            Me.PanelBlueBorder3.Padding = New System.Windows.Forms.Padding(1)
-            Me.PanelBlueBorder3.Size = New System.Drawing.Size(631, 249)
-            Me.PanelBlueBorder3.TabIndex = 3
+            Me.ImportSpreadPanel.Controls.Add(Me.PreviewSpread)
+            Me.ImportSpreadPanel.Location = New System.Drawing.Point(4, 29)
+            Me.ImportSpreadPanel.Margin = New System.Windows.Forms.Padding(4, 0, 0, 0)
+            Me.ImportSpreadPanel.Name = StringTable2.GetText(43652)
+            Me.ImportSpreadPanel.Padding = New System.Windows.Forms.Padding(1)
+            Me.ImportSpreadPanel.Size = New System.Drawing.Size(631, 249)
+            Me.ImportSpreadPanel.TabIndex = 3
             '
             'PreviewSpread
             '
@@ -302,98 +311,98 @@ Namespace Charting
             Me.PreviewSpread.RowSplitBoxPolicy = FarPoint.Win.Spread.SplitBoxPolicy.AsNeeded
             Me.PreviewSpread.ScrollBarTrackPolicy = FarPoint.Win.Spread.ScrollBarTrackPolicy.Both
             Me.PreviewSpread.SelectionBlockOptions = FarPoint.Win.Spread.SelectionBlockOptions.Columns
-            Me.PreviewSpread.Sheets.AddRange(New FarPoint.Win.Spread.SheetView() {Me.PreviewSpread_Sheet1})
+            Me.PreviewSpread.Sheets.AddRange(New FarPoint.Win.Spread.SheetView() {Me.PreviewSheet})
             Me.PreviewSpread.Size = New System.Drawing.Size(629, 247)
             Me.PreviewSpread.SuspendAnimations = True
             Me.PreviewSpread.TabIndex = MaxPreviewRows
             '
-            'PreviewSpread_Sheet1
+            'PreviewSheet
             '
-            Me.PreviewSpread_Sheet1.Reset()
-            Me.PreviewSpread_Sheet1.SheetName = StringTable2.GetText(120684)
-            Me.PreviewSpread_Sheet1.ReferenceStyle = FarPoint.Win.Spread.Model.ReferenceStyle.R1C1
-            Me.PreviewSpread_Sheet1.ColumnCount = 100
-            Me.PreviewSpread_Sheet1.RowCount = 100
-            Me.PreviewSpread_Sheet1.AutoCalculation = False
-            Me.PreviewSpread_Sheet1.AutoUpdateNotes = False
-            Me.PreviewSpread_Sheet1.ColumnFooter.Columns.Default.Resizable = True
-            Me.PreviewSpread_Sheet1.ColumnHeader.Columns.Default.Resizable = True
-            Me.PreviewSpread_Sheet1.ColumnHeader.DefaultStyle.NoteIndicatorColor = System.Drawing.Color.Red
-            Me.PreviewSpread_Sheet1.ColumnHeader.DefaultStyle.Parent = StringTable2.GetText(185513)
-            Me.PreviewSpread_Sheet1.ColumnHeader.DefaultStyle.Renderer = FpButton1
-            Me.PreviewSpread_Sheet1.Columns.Default.Resizable = True
-            Me.PreviewSpread_Sheet1.DefaultStyle.NoteIndicatorColor = System.Drawing.Color.Red
-            Me.PreviewSpread_Sheet1.DefaultStyle.Parent = StringTable2.GetText(185698)
-            Me.PreviewSpread_Sheet1.DefaultStyle.VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
-            Me.PreviewSpread_Sheet1.RowHeader.Cells.Get(0, 0).Value = StringTable2.GetText(273110)
-            Me.PreviewSpread_Sheet1.RowHeader.Cells.Get(1, 0).Value = StringTable2.GetText(260864)
-            Me.PreviewSpread_Sheet1.RowHeader.Cells.Get(2, 0).Value = StringTable2.GetText(28068)
-            Me.PreviewSpread_Sheet1.RowHeader.Cells.Get(3, 0).Value = StringTable2.GetText(20294)
-            Me.PreviewSpread_Sheet1.RowHeader.Cells.Get(4, 0).Value = StringTable2.GetText(20300)
-            Me.PreviewSpread_Sheet1.RowHeader.Columns.Default.Resizable = False
-            Me.PreviewSpread_Sheet1.RowHeader.Columns.Get(0).Width = 103.0!
-            Me.PreviewSpread_Sheet1.RowHeader.Rows.Default.Resizable = False
-            Me.PreviewSpread_Sheet1.Rows.Default.Resizable = False
-            Me.PreviewSpread_Sheet1.Rows.Get(0).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.General
-            Me.PreviewSpread_Sheet1.Rows.Get(0).Label = StringTable2.GetText(273110)
-            Me.PreviewSpread_Sheet1.SelectionPolicy = FarPoint.Win.Spread.Model.SelectionPolicy.MultiRange
-            Me.PreviewSpread_Sheet1.SelectionUnit = FarPoint.Win.Spread.Model.SelectionUnit.Column
-            Me.PreviewSpread_Sheet1.ReferenceStyle = FarPoint.Win.Spread.Model.ReferenceStyle.A1
+            Me.PreviewSheet.Reset()
+            Me.PreviewSheet.SheetName = StringTable2.GetText(120684)
+            Me.PreviewSheet.ReferenceStyle = FarPoint.Win.Spread.Model.ReferenceStyle.R1C1
+            Me.PreviewSheet.ColumnCount = 100
+            Me.PreviewSheet.RowCount = 100
+            Me.PreviewSheet.AutoCalculation = False
+            Me.PreviewSheet.AutoUpdateNotes = False
+            Me.PreviewSheet.ColumnFooter.Columns.Default.Resizable = True
+            Me.PreviewSheet.ColumnHeader.Columns.Default.Resizable = True
+            Me.PreviewSheet.ColumnHeader.DefaultStyle.NoteIndicatorColor = System.Drawing.Color.Red
+            Me.PreviewSheet.ColumnHeader.DefaultStyle.Parent = StringTable2.GetText(185513)
+            Me.PreviewSheet.ColumnHeader.DefaultStyle.Renderer = FpButton1
+            Me.PreviewSheet.Columns.Default.Resizable = True
+            Me.PreviewSheet.DefaultStyle.NoteIndicatorColor = System.Drawing.Color.Red
+            Me.PreviewSheet.DefaultStyle.Parent = StringTable2.GetText(185698)
+            Me.PreviewSheet.DefaultStyle.VerticalAlignment = FarPoint.Win.Spread.CellVerticalAlignment.Center
+            Me.PreviewSheet.RowHeader.Cells.Get(0, 0).Value = StringTable2.GetText(273110)
+            Me.PreviewSheet.RowHeader.Cells.Get(1, 0).Value = StringTable2.GetText(260864)
+            Me.PreviewSheet.RowHeader.Cells.Get(2, 0).Value = StringTable2.GetText(28068)
+            Me.PreviewSheet.RowHeader.Cells.Get(3, 0).Value = StringTable2.GetText(20294)
+            Me.PreviewSheet.RowHeader.Cells.Get(4, 0).Value = StringTable2.GetText(20300)
+            Me.PreviewSheet.RowHeader.Columns.Default.Resizable = False
+            Me.PreviewSheet.RowHeader.Columns.Get(0).Width = 103.0!
+            Me.PreviewSheet.RowHeader.Rows.Default.Resizable = False
+            Me.PreviewSheet.Rows.Default.Resizable = False
+            Me.PreviewSheet.Rows.Get(0).HorizontalAlignment = FarPoint.Win.Spread.CellHorizontalAlignment.General
+            Me.PreviewSheet.Rows.Get(0).Label = StringTable2.GetText(273110)
+            Me.PreviewSheet.SelectionPolicy = FarPoint.Win.Spread.Model.SelectionPolicy.MultiRange
+            Me.PreviewSheet.SelectionUnit = FarPoint.Win.Spread.Model.SelectionUnit.Column
+            Me.PreviewSheet.ReferenceStyle = FarPoint.Win.Spread.Model.ReferenceStyle.A1
             '
-            'Panel1
+            'pnlSelectColumns
             '
-            Me.Panel1.AutoSize = True
-            Me.Panel1.BackColor = System.Drawing.Color.Transparent
-            Me.Panel1.Controls.Add(Me.ButtonViewOptions)
-            Me.Panel1.Controls.Add(Me.ButtonSortAscending)
-            Me.Panel1.Controls.Add(Me.CheckBoxShowRedOnly)
-            Me.Panel1.Dock = System.Windows.Forms.DockStyle.Bottom
-            Me.Panel1.Location = New System.Drawing.Point(3, 315)
-            Me.Panel1.Margin = New System.Windows.Forms.Padding(3, 3, 0, 3)
-            Me.Panel1.Name = StringTable2.GetText(273125)
-            Me.Panel1.Size = New System.Drawing.Size(632, 32)
-            Me.Panel1.TabIndex = 3
+            Me.pnlSelectColumns.AutoSize = True
+            Me.pnlSelectColumns.BackColor = System.Drawing.Color.Transparent
+            Me.pnlSelectColumns.Controls.Add(Me.RowHeaderButton)
+            Me.pnlSelectColumns.Controls.Add(Me.Button_DoNotImportSelection)
+            Me.pnlSelectColumns.Controls.Add(Me.cbShowAllCol)
+            Me.pnlSelectColumns.Dock = System.Windows.Forms.DockStyle.Bottom
+            Me.pnlSelectColumns.Location = New System.Drawing.Point(3, 315)
+            Me.pnlSelectColumns.Margin = New System.Windows.Forms.Padding(3, 3, 0, 3)
+            Me.pnlSelectColumns.Name = StringTable2.GetText(273125)
+            Me.pnlSelectColumns.Size = New System.Drawing.Size(632, 32)
+            Me.pnlSelectColumns.TabIndex = 3
             '
-            'ButtonViewOptions
+            'RowHeaderButton
             '
-            Me.ButtonViewOptions.Location = New System.Drawing.Point(0, 0)
-            Me.ButtonViewOptions.Name = StringTable2.GetText(273152)
-            Me.ButtonViewOptions.Size = New System.Drawing.Size(215, 29)
-            Me.ButtonViewOptions.TabIndex = 1
-            Me.ButtonViewOptions.Text = StringTable2.GetText(273197)
-            Me.ButtonViewOptions.UseVisualStyleBackColor = True
+            Me.RowHeaderButton.Location = New System.Drawing.Point(0, 0)
+            Me.RowHeaderButton.Name = StringTable2.GetText(273152)
+            Me.RowHeaderButton.Size = New System.Drawing.Size(215, 29)
+            Me.RowHeaderButton.TabIndex = 1
+            Me.RowHeaderButton.Text = StringTable2.GetText(273197)
+            Me.RowHeaderButton.UseVisualStyleBackColor = True
             '
-            'ButtonSortAscending
+            'Button_DoNotImportSelection
             '
-            Me.ButtonSortAscending.Location = New System.Drawing.Point(218, 0)
-            Me.ButtonSortAscending.Name = StringTable2.GetText(273244)
-            Me.ButtonSortAscending.Size = New System.Drawing.Size(215, 29)
-            Me.ButtonSortAscending.TabIndex = 2
-            Me.ButtonSortAscending.Text = StringTable2.GetText(273299)
-            Me.ButtonSortAscending.UseVisualStyleBackColor = True
+            Me.Button_DoNotImportSelection.Location = New System.Drawing.Point(218, 0)
+            Me.Button_DoNotImportSelection.Name = StringTable2.GetText(273244)
+            Me.Button_DoNotImportSelection.Size = New System.Drawing.Size(215, 29)
+            Me.Button_DoNotImportSelection.TabIndex = 2
+            Me.Button_DoNotImportSelection.Text = StringTable2.GetText(273299)
+            Me.Button_DoNotImportSelection.UseVisualStyleBackColor = True
             '
-            'CheckBoxShowRedOnly
+            'cbShowAllCol
             '
-            Me.CheckBoxShowRedOnly.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-            Me.CheckBoxShowRedOnly.AutoSize = True
-            Me.CheckBoxShowRedOnly.Location = New System.Drawing.Point(451, 0)
-            Me.CheckBoxShowRedOnly.Name = StringTable2.GetText(273360)
-            Me.CheckBoxShowRedOnly.Size = New System.Drawing.Size(187, 20)
-            Me.CheckBoxShowRedOnly.TabIndex = 3
-            Me.CheckBoxShowRedOnly.Text = StringTable2.GetText(273413)
-            Me.CheckBoxShowRedOnly.UseVisualStyleBackColor = True
+            Me.cbShowAllCol.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+            Me.cbShowAllCol.AutoSize = True
+            Me.cbShowAllCol.Location = New System.Drawing.Point(451, 0)
+            Me.cbShowAllCol.Name = StringTable2.GetText(273360)
+            Me.cbShowAllCol.Size = New System.Drawing.Size(187, 20)
+            Me.cbShowAllCol.TabIndex = 3
+            Me.cbShowAllCol.Text = StringTable2.GetText(273413)
+            Me.cbShowAllCol.UseVisualStyleBackColor = True
             '
-            'PanelNC1
+            'pnlColumnNames
             '
-            Me.PanelNC1.AutoSize = True
-            Me.PanelNC1.Controls.Add(Me.Label11)
-            Me.PanelNC1.Controls.Add(Me.ButtonCopyOutputToOtherApp)
-            Me.PanelNC1.Dock = System.Windows.Forms.DockStyle.Top
-            Me.PanelNC1.Location = New System.Drawing.Point(3, 0)
-            Me.PanelNC1.Margin = New System.Windows.Forms.Padding(3, 0, 0, 0)
-            Me.PanelNC1.Name = StringTable2.GetText(273464)
-            Me.PanelNC1.Size = New System.Drawing.Size(632, 29)
-            Me.PanelNC1.TabIndex = 1
+            Me.pnlColumnNames.AutoSize = True
+            Me.pnlColumnNames.Controls.Add(Me.Label11)
+            Me.pnlColumnNames.Controls.Add(Me.ButtonCopyOutputToOtherApp)
+            Me.pnlColumnNames.Dock = System.Windows.Forms.DockStyle.Top
+            Me.pnlColumnNames.Location = New System.Drawing.Point(3, 0)
+            Me.pnlColumnNames.Margin = New System.Windows.Forms.Padding(3, 0, 0, 0)
+            Me.pnlColumnNames.Name = StringTable2.GetText(273464)
+            Me.pnlColumnNames.Size = New System.Drawing.Size(632, 29)
+            Me.pnlColumnNames.TabIndex = 1
             '
             'Label11
             '
@@ -448,149 +457,149 @@ Namespace Charting
             Me.Label10.TabIndex = 0
             Me.Label10.Text = StringTable2.GetText(273863)
             '
-            'PanelHeadingUnderlineTop4
+            'pnlPreview
             '
-            Me.PanelHeadingUnderlineTop4.BackColor = System.Drawing.Color.White
-            Me.PanelHeadingUnderlineTop4.Controls.Add(Me.PanelBlueBorder6)
-            Me.PanelHeadingUnderlineTop4.Controls.Add(Me.PanelInterpretationPicture)
-            Me.PanelHeadingUnderlineTop4.Dock = System.Windows.Forms.DockStyle.Top
-            Me.PanelHeadingUnderlineTop4.LabelText = StringTable2.GetText(273892)
-            Me.PanelHeadingUnderlineTop4.Location = New System.Drawing.Point(11, 713)
-            Me.PanelHeadingUnderlineTop4.Name = StringTable2.GetText(273967)
-            Me.PanelHeadingUnderlineTop4.Padding = New System.Windows.Forms.Padding(0, 4, 10, 10)
-            Me.PanelHeadingUnderlineTop4.Size = New System.Drawing.Size(651, 200)
-            Me.PanelHeadingUnderlineTop4.TabIndex = 6
+            Me.pnlPreview.BackColor = System.Drawing.Color.White
+            Me.pnlPreview.Controls.Add(Me.PanelBlueBorder1)
+            Me.pnlPreview.Controls.Add(Me.LineNumberPanel)
+            Me.pnlPreview.Dock = System.Windows.Forms.DockStyle.Top
+            Me.pnlPreview.LabelText = StringTable2.GetText(273892)
+            Me.pnlPreview.Location = New System.Drawing.Point(11, 713)
+            Me.pnlPreview.Name = StringTable2.GetText(273967)
+            Me.pnlPreview.Padding = New System.Windows.Forms.Padding(0, 4, 10, 10)
+            Me.pnlPreview.Size = New System.Drawing.Size(651, 200)
+            Me.pnlPreview.TabIndex = 6
             '
-            'PanelBlueBorder6
+            'PanelBlueBorder1
             '
-            Me.PanelBlueBorder6.Controls.Add(Me.RichTextBoxInterpretation)
-            Me.PanelBlueBorder6.Location = New System.Drawing.Point(30, 23)
-            Me.PanelBlueBorder6.Name = StringTable2.GetText(7021)
-            Me.PanelBlueBorder6.Padding = New System.Windows.Forms.Padding(1)
-            Me.PanelBlueBorder6.Size = New System.Drawing.Size(610, 166)
-            Me.PanelBlueBorder6.TabIndex = 103
+            Me.PanelBlueBorder1.Controls.Add(Me.DataFileTextBox)
+            Me.PanelBlueBorder1.Location = New System.Drawing.Point(30, 23)
+            Me.PanelBlueBorder1.Name = StringTable2.GetText(7021)
+            Me.PanelBlueBorder1.Padding = New System.Windows.Forms.Padding(1)
+            Me.PanelBlueBorder1.Size = New System.Drawing.Size(610, 166)
+            Me.PanelBlueBorder1.TabIndex = 103
             '
-            'RichTextBoxInterpretation
+            'DataFileTextBox
             '
-            Me.RichTextBoxInterpretation.BackColor = System.Drawing.Color.White
-            Me.RichTextBoxInterpretation.BorderStyle = System.Windows.Forms.BorderStyle.None
-            Me.RichTextBoxInterpretation.Cursor = System.Windows.Forms.Cursors.Default
-            Me.RichTextBoxInterpretation.DetectUrls = False
-            Me.RichTextBoxInterpretation.Dock = System.Windows.Forms.DockStyle.Fill
-            Me.RichTextBoxInterpretation.Font = New System.Drawing.Font(StringTable2.GetText(273990), 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-            Me.RichTextBoxInterpretation.Location = New System.Drawing.Point(1, 1)
-            Me.RichTextBoxInterpretation.Name = StringTable2.GetText(274013)
-            Me.RichTextBoxInterpretation.ReadOnly = True
-            Me.RichTextBoxInterpretation.ScrollBars = System.Windows.Forms.RichTextBoxScrollBars.ForcedBoth
-            Me.RichTextBoxInterpretation.Size = New System.Drawing.Size(608, 164)
-            Me.RichTextBoxInterpretation.TabIndex = 101
-            Me.RichTextBoxInterpretation.Text = ""
-            Me.RichTextBoxInterpretation.WordWrap = False
+            Me.DataFileTextBox.BackColor = System.Drawing.Color.White
+            Me.DataFileTextBox.BorderStyle = System.Windows.Forms.BorderStyle.None
+            Me.DataFileTextBox.Cursor = System.Windows.Forms.Cursors.Default
+            Me.DataFileTextBox.DetectUrls = False
+            Me.DataFileTextBox.Dock = System.Windows.Forms.DockStyle.Fill
+            Me.DataFileTextBox.Font = New System.Drawing.Font(StringTable2.GetText(273990), 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+            Me.DataFileTextBox.Location = New System.Drawing.Point(1, 1)
+            Me.DataFileTextBox.Name = StringTable2.GetText(274013)
+            Me.DataFileTextBox.ReadOnly = True
+            Me.DataFileTextBox.ScrollBars = System.Windows.Forms.RichTextBoxScrollBars.ForcedBoth
+            Me.DataFileTextBox.Size = New System.Drawing.Size(608, 164)
+            Me.DataFileTextBox.TabIndex = 101
+            Me.DataFileTextBox.Text = ""
+            Me.DataFileTextBox.WordWrap = False
             '
-            'PanelInterpretationPicture
+            'LineNumberPanel
             '
-            Me.PanelInterpretationPicture.Controls.Add(Me.PictureBox1)
-            Me.PanelInterpretationPicture.Dock = System.Windows.Forms.DockStyle.Left
-            Me.PanelInterpretationPicture.Location = New System.Drawing.Point(1, 23)
-            Me.PanelInterpretationPicture.Name = StringTable2.GetText(244)
-            Me.PanelInterpretationPicture.Padding = New System.Windows.Forms.Padding(0, 1, 0, 21)
-            Me.PanelInterpretationPicture.Size = New System.Drawing.Size(29, 166)
-            Me.PanelInterpretationPicture.TabIndex = 105
+            Me.LineNumberPanel.Controls.Add(Me.LineNumberPicture)
+            Me.LineNumberPanel.Dock = System.Windows.Forms.DockStyle.Left
+            Me.LineNumberPanel.Location = New System.Drawing.Point(1, 23)
+            Me.LineNumberPanel.Name = StringTable2.GetText(244)
+            Me.LineNumberPanel.Padding = New System.Windows.Forms.Padding(0, 1, 0, 21)
+            Me.LineNumberPanel.Size = New System.Drawing.Size(29, 166)
+            Me.LineNumberPanel.TabIndex = 105
             '
-            'PictureBox1
+            'LineNumberPicture
             '
-            Me.PictureBox1.BackColor = System.Drawing.Color.Transparent
-            Me.PictureBox1.Dock = System.Windows.Forms.DockStyle.Fill
-            Me.PictureBox1.Location = New System.Drawing.Point(0, 1)
-            Me.PictureBox1.Name = StringTable2.GetText(274038)
-            Me.PictureBox1.Size = New System.Drawing.Size(29, 144)
-            Me.PictureBox1.TabIndex = 102
-            Me.PictureBox1.TabStop = False
+            Me.LineNumberPicture.BackColor = System.Drawing.Color.Transparent
+            Me.LineNumberPicture.Dock = System.Windows.Forms.DockStyle.Fill
+            Me.LineNumberPicture.Location = New System.Drawing.Point(0, 1)
+            Me.LineNumberPicture.Name = StringTable2.GetText(274038)
+            Me.LineNumberPicture.Size = New System.Drawing.Size(29, 144)
+            Me.LineNumberPicture.TabIndex = 102
+            Me.LineNumberPicture.TabStop = False
             '
-            'PanelMethod
+            'pnlSheets
             '
-            Me.PanelMethod.AutoSize = True
-            Me.PanelMethod.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
-            Me.PanelMethod.Controls.Add(Me.Label8)
-            Me.PanelMethod.Controls.Add(Me.ListBoxMethods)
-            Me.PanelMethod.Controls.Add(Me.ButtonExportResults)
-            Me.PanelMethod.Controls.Add(Me.ButtonHelp)
-            Me.PanelMethod.Controls.Add(Me.LabelValidationMessage4)
-            Me.PanelMethod.Dock = System.Windows.Forms.DockStyle.Top
-            Me.PanelMethod.Location = New System.Drawing.Point(11, 514)
-            Me.PanelMethod.Name = StringTable2.GetText(274063)
-            Me.PanelMethod.Size = New System.Drawing.Size(651, 199)
-            Me.PanelMethod.TabIndex = 5
+            Me.pnlSheets.AutoSize = True
+            Me.pnlSheets.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
+            Me.pnlSheets.Controls.Add(Me.TableListLabel)
+            Me.pnlSheets.Controls.Add(Me.lstSheets)
+            Me.pnlSheets.Controls.Add(Me.btnSelectAll)
+            Me.pnlSheets.Controls.Add(Me.btnViewData)
+            Me.pnlSheets.Controls.Add(Me.SheetCountBox)
+            Me.pnlSheets.Dock = System.Windows.Forms.DockStyle.Top
+            Me.pnlSheets.Location = New System.Drawing.Point(11, 514)
+            Me.pnlSheets.Name = StringTable2.GetText(274063)
+            Me.pnlSheets.Size = New System.Drawing.Size(651, 199)
+            Me.pnlSheets.TabIndex = 5
             '
-            'Label8
+            'TableListLabel
             '
-            Me.Label8.AutoSize = True
-            Me.Label8.Location = New System.Drawing.Point(-3, 11)
-            Me.Label8.Margin = New System.Windows.Forms.Padding(5)
-            Me.Label8.Name = StringTable2.GetText(45452)
-            Me.Label8.Size = New System.Drawing.Size(152, 16)
-            Me.Label8.TabIndex = 0
-            Me.Label8.Text = StringTable2.GetText(274080)
+            Me.TableListLabel.AutoSize = True
+            Me.TableListLabel.Location = New System.Drawing.Point(-3, 11)
+            Me.TableListLabel.Margin = New System.Windows.Forms.Padding(5)
+            Me.TableListLabel.Name = StringTable2.GetText(45452)
+            Me.TableListLabel.Size = New System.Drawing.Size(152, 16)
+            Me.TableListLabel.TabIndex = 0
+            Me.TableListLabel.Text = StringTable2.GetText(274080)
             '
-            'ListBoxMethods
+            'lstSheets
             '
-            Me.ListBoxMethods.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+            Me.lstSheets.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
                 Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-            Me.ListBoxMethods.FormattingEnabled = True
-            Me.ListBoxMethods.HorizontalScrollbar = True
-            Me.ListBoxMethods.ItemHeight = 16
-            Me.ListBoxMethods.Location = New System.Drawing.Point(0, 31)
-            Me.ListBoxMethods.Margin = New System.Windows.Forms.Padding(5, 5, 5, 15)
-            Me.ListBoxMethods.MultiColumn = True
-            Me.ListBoxMethods.Name = StringTable2.GetText(274133)
-            Me.ListBoxMethods.Size = New System.Drawing.Size(643, 116)
-            Me.ListBoxMethods.TabIndex = 1
+            Me.lstSheets.FormattingEnabled = True
+            Me.lstSheets.HorizontalScrollbar = True
+            Me.lstSheets.ItemHeight = 16
+            Me.lstSheets.Location = New System.Drawing.Point(0, 31)
+            Me.lstSheets.Margin = New System.Windows.Forms.Padding(5, 5, 5, 15)
+            Me.lstSheets.MultiColumn = True
+            Me.lstSheets.Name = StringTable2.GetText(274133)
+            Me.lstSheets.Size = New System.Drawing.Size(643, 116)
+            Me.lstSheets.TabIndex = 1
             '
-            'ButtonExportResults
+            'btnSelectAll
             '
-            Me.ButtonExportResults.Location = New System.Drawing.Point(0, 153)
-            Me.ButtonExportResults.Margin = New System.Windows.Forms.Padding(5)
-            Me.ButtonExportResults.Name = StringTable2.GetText(274152)
-            Me.ButtonExportResults.Size = New System.Drawing.Size(162, 29)
-            Me.ButtonExportResults.TabIndex = 106
-            Me.ButtonExportResults.Text = StringTable2.GetText(274183)
-            Me.ButtonExportResults.UseVisualStyleBackColor = True
+            Me.btnSelectAll.Location = New System.Drawing.Point(0, 153)
+            Me.btnSelectAll.Margin = New System.Windows.Forms.Padding(5)
+            Me.btnSelectAll.Name = StringTable2.GetText(274152)
+            Me.btnSelectAll.Size = New System.Drawing.Size(162, 29)
+            Me.btnSelectAll.TabIndex = 106
+            Me.btnSelectAll.Text = StringTable2.GetText(274183)
+            Me.btnSelectAll.UseVisualStyleBackColor = True
             '
-            'ButtonHelp
+            'btnViewData
             '
-            Me.ButtonHelp.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-            Me.ButtonHelp.Location = New System.Drawing.Point(540, 1)
-            Me.ButtonHelp.Margin = New System.Windows.Forms.Padding(5)
-            Me.ButtonHelp.Name = StringTable2.GetText(274222)
-            Me.ButtonHelp.Size = New System.Drawing.Size(104, 30)
-            Me.ButtonHelp.TabIndex = 2
-            Me.ButtonHelp.Text = StringTable2.GetText(274247)
-            Me.ButtonHelp.UseVisualStyleBackColor = True
+            Me.btnViewData.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+            Me.btnViewData.Location = New System.Drawing.Point(540, 1)
+            Me.btnViewData.Margin = New System.Windows.Forms.Padding(5)
+            Me.btnViewData.Name = StringTable2.GetText(274222)
+            Me.btnViewData.Size = New System.Drawing.Size(104, 30)
+            Me.btnViewData.TabIndex = 2
+            Me.btnViewData.Text = StringTable2.GetText(274247)
+            Me.btnViewData.UseVisualStyleBackColor = True
             '
-            'LabelValidationMessage4
+            'SheetCountBox
             '
-            Me.LabelValidationMessage4.AutoSize = True
-            Me.LabelValidationMessage4.Location = New System.Drawing.Point(169, 152)
-            Me.LabelValidationMessage4.Margin = New System.Windows.Forms.Padding(5, 5, 5, 15)
-            Me.LabelValidationMessage4.MaximumSize = New System.Drawing.Size(450, 0)
-            Me.LabelValidationMessage4.Name = StringTable2.GetText(14192)
-            Me.LabelValidationMessage4.Size = New System.Drawing.Size(450, 32)
-            Me.LabelValidationMessage4.TabIndex = 105
-            Me.LabelValidationMessage4.Text = StringTable2.GetText(274270)
+            Me.SheetCountBox.AutoSize = True
+            Me.SheetCountBox.Location = New System.Drawing.Point(169, 152)
+            Me.SheetCountBox.Margin = New System.Windows.Forms.Padding(5, 5, 5, 15)
+            Me.SheetCountBox.MaximumSize = New System.Drawing.Size(450, 0)
+            Me.SheetCountBox.Name = StringTable2.GetText(14192)
+            Me.SheetCountBox.Size = New System.Drawing.Size(450, 32)
+            Me.SheetCountBox.TabIndex = 105
+            Me.SheetCountBox.Text = StringTable2.GetText(274270)
             '
-            'PanelHeadingUnderlineTop6
+            'pnlTextOptions
             '
-            Me.PanelHeadingUnderlineTop6.BackColor = System.Drawing.Color.Transparent
-            Me.PanelHeadingUnderlineTop6.Controls.Add(Me.ComboBoxNumberOfComparisonTests2)
-            Me.PanelHeadingUnderlineTop6.Controls.Add(Me.ComboBoxNumberOfComparisonTests1)
-            Me.PanelHeadingUnderlineTop6.Controls.Add(Me.Label9)
-            Me.PanelHeadingUnderlineTop6.Controls.Add(Me.Label13)
-            Me.PanelHeadingUnderlineTop6.Dock = System.Windows.Forms.DockStyle.Top
-            Me.PanelHeadingUnderlineTop6.LabelText = StringTable2.GetText(172932)
-            Me.PanelHeadingUnderlineTop6.Location = New System.Drawing.Point(11, 406)
-            Me.PanelHeadingUnderlineTop6.Name = StringTable2.GetText(274482)
-            Me.PanelHeadingUnderlineTop6.Size = New System.Drawing.Size(651, 108)
-            Me.PanelHeadingUnderlineTop6.TabIndex = 4
+            Me.pnlTextOptions.BackColor = System.Drawing.Color.Transparent
+            Me.pnlTextOptions.Controls.Add(Me.ComboBoxNumberOfComparisonTests2)
+            Me.pnlTextOptions.Controls.Add(Me.ComboBoxNumberOfComparisonTests1)
+            Me.pnlTextOptions.Controls.Add(Me.Label9)
+            Me.pnlTextOptions.Controls.Add(Me.Label13)
+            Me.pnlTextOptions.Dock = System.Windows.Forms.DockStyle.Top
+            Me.pnlTextOptions.LabelText = StringTable2.GetText(172932)
+            Me.pnlTextOptions.Location = New System.Drawing.Point(11, 406)
+            Me.pnlTextOptions.Name = StringTable2.GetText(274482)
+            Me.pnlTextOptions.Size = New System.Drawing.Size(651, 108)
+            Me.pnlTextOptions.TabIndex = 4
             '
             'ComboBoxNumberOfComparisonTests2
             '
@@ -634,32 +643,32 @@ Namespace Charting
             Me.Label13.TabIndex = 4
             Me.Label13.Text = StringTable2.GetText(274624)
             '
-            'PanelNC2
+            'pnlFieldWidths
             '
-            Me.PanelNC2.AutoSize = True
-            Me.PanelNC2.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
-            Me.PanelNC2.BackColor = System.Drawing.Color.Transparent
-            Me.PanelNC2.Controls.Add(Me.LabelValidationMessage3)
-            Me.PanelNC2.Controls.Add(Me.Label3)
-            Me.PanelNC2.Controls.Add(Me.ButtonRun)
-            Me.PanelNC2.Controls.Add(Me.TextBoxNC1)
-            Me.PanelNC2.Dock = System.Windows.Forms.DockStyle.Top
-            Me.PanelNC2.Location = New System.Drawing.Point(11, 262)
-            Me.PanelNC2.Name = StringTable2.GetText(173568)
-            Me.PanelNC2.Size = New System.Drawing.Size(651, 144)
-            Me.PanelNC2.TabIndex = 3
+            Me.pnlFieldWidths.AutoSize = True
+            Me.pnlFieldWidths.AutoSizeMode = System.Windows.Forms.AutoSizeMode.GrowAndShrink
+            Me.pnlFieldWidths.BackColor = System.Drawing.Color.Transparent
+            Me.pnlFieldWidths.Controls.Add(Me.FixedFormatNoteLabel)
+            Me.pnlFieldWidths.Controls.Add(Me.Label3)
+            Me.pnlFieldWidths.Controls.Add(Me.btnRefresh)
+            Me.pnlFieldWidths.Controls.Add(Me.FixedFormatTextBox)
+            Me.pnlFieldWidths.Dock = System.Windows.Forms.DockStyle.Top
+            Me.pnlFieldWidths.Location = New System.Drawing.Point(11, 262)
+            Me.pnlFieldWidths.Name = StringTable2.GetText(173568)
+            Me.pnlFieldWidths.Size = New System.Drawing.Size(651, 144)
+            Me.pnlFieldWidths.TabIndex = 3
             '
-            'LabelValidationMessage3
+            'FixedFormatNoteLabel
             '
-            Me.LabelValidationMessage3.AutoSize = True
-            Me.LabelValidationMessage3.Location = New System.Drawing.Point(169, 110)
-            Me.LabelValidationMessage3.Margin = New System.Windows.Forms.Padding(5, 5, 5, 15)
-            Me.LabelValidationMessage3.MaximumSize = New System.Drawing.Size(470, 0)
-            Me.LabelValidationMessage3.MinimumSize = New System.Drawing.Size(470, 0)
-            Me.LabelValidationMessage3.Name = StringTable2.GetText(173758)
-            Me.LabelValidationMessage3.Size = New System.Drawing.Size(470, 16)
-            Me.LabelValidationMessage3.TabIndex = 104
-            Me.LabelValidationMessage3.Text = StringTable2.GetText(173793)
+            Me.FixedFormatNoteLabel.AutoSize = True
+            Me.FixedFormatNoteLabel.Location = New System.Drawing.Point(169, 110)
+            Me.FixedFormatNoteLabel.Margin = New System.Windows.Forms.Padding(5, 5, 5, 15)
+            Me.FixedFormatNoteLabel.MaximumSize = New System.Drawing.Size(470, 0)
+            Me.FixedFormatNoteLabel.MinimumSize = New System.Drawing.Size(470, 0)
+            Me.FixedFormatNoteLabel.Name = StringTable2.GetText(173758)
+            Me.FixedFormatNoteLabel.Size = New System.Drawing.Size(470, 16)
+            Me.FixedFormatNoteLabel.TabIndex = 104
+            Me.FixedFormatNoteLabel.Text = StringTable2.GetText(173793)
             '
             'Label3
             '
@@ -671,45 +680,45 @@ Namespace Charting
             Me.Label3.TabIndex = 0
             Me.Label3.Text = StringTable2.GetText(274689)
             '
-            'ButtonRun
+            'btnRefresh
             '
-            Me.ButtonRun.Location = New System.Drawing.Point(-1, 110)
-            Me.ButtonRun.Margin = New System.Windows.Forms.Padding(5)
-            Me.ButtonRun.Name = StringTable2.GetText(274790)
-            Me.ButtonRun.Size = New System.Drawing.Size(162, 29)
-            Me.ButtonRun.TabIndex = 2
-            Me.ButtonRun.Text = StringTable2.GetText(274183)
-            Me.ButtonRun.UseVisualStyleBackColor = True
+            Me.btnRefresh.Location = New System.Drawing.Point(-1, 110)
+            Me.btnRefresh.Margin = New System.Windows.Forms.Padding(5)
+            Me.btnRefresh.Name = StringTable2.GetText(274790)
+            Me.btnRefresh.Size = New System.Drawing.Size(162, 29)
+            Me.btnRefresh.TabIndex = 2
+            Me.btnRefresh.Text = StringTable2.GetText(274183)
+            Me.btnRefresh.UseVisualStyleBackColor = True
             '
-            'TextBoxNC1
+            'FixedFormatTextBox
             '
-            Me.TextBoxNC1.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+            Me.FixedFormatTextBox.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
                 Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-            Me.TextBoxNC1.Location = New System.Drawing.Point(0, 20)
-            Me.TextBoxNC1.Margin = New System.Windows.Forms.Padding(5)
-            Me.TextBoxNC1.Multiline = True
-            Me.TextBoxNC1.Name = StringTable2.GetText(274819)
-            Me.TextBoxNC1.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
-            Me.TextBoxNC1.Size = New System.Drawing.Size(650, 80)
-            Me.TextBoxNC1.TabIndex = 1
-            Me.TextBoxNC1.Text = StringTable2.GetText(274838)
+            Me.FixedFormatTextBox.Location = New System.Drawing.Point(0, 20)
+            Me.FixedFormatTextBox.Margin = New System.Windows.Forms.Padding(5)
+            Me.FixedFormatTextBox.Multiline = True
+            Me.FixedFormatTextBox.Name = StringTable2.GetText(274819)
+            Me.FixedFormatTextBox.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
+            Me.FixedFormatTextBox.Size = New System.Drawing.Size(650, 80)
+            Me.FixedFormatTextBox.TabIndex = 1
+            Me.FixedFormatTextBox.Text = StringTable2.GetText(274838)
             '
-            'PanelNC3
+            'pnlDelimiter
             '
-            Me.PanelNC3.BackColor = System.Drawing.Color.Transparent
-            Me.PanelNC3.Controls.Add(Me.Label1)
-            Me.PanelNC3.Controls.Add(Me.RadioButton4)
-            Me.PanelNC3.Controls.Add(Me.RadioButtonDisplayRanks)
-            Me.PanelNC3.Controls.Add(Me.RadioButton1)
-            Me.PanelNC3.Controls.Add(Me.RadioButton3)
-            Me.PanelNC3.Controls.Add(Me.TextBoxGroup2Name)
-            Me.PanelNC3.Controls.Add(Me.RadioButton6)
-            Me.PanelNC3.Controls.Add(Me.RadioButton5)
-            Me.PanelNC3.Dock = System.Windows.Forms.DockStyle.Top
-            Me.PanelNC3.Location = New System.Drawing.Point(11, 141)
-            Me.PanelNC3.Name = StringTable2.GetText(173852)
-            Me.PanelNC3.Size = New System.Drawing.Size(651, 121)
-            Me.PanelNC3.TabIndex = 2
+            Me.pnlDelimiter.BackColor = System.Drawing.Color.Transparent
+            Me.pnlDelimiter.Controls.Add(Me.Label1)
+            Me.pnlDelimiter.Controls.Add(Me.Delim4)
+            Me.pnlDelimiter.Controls.Add(Me.Delim1)
+            Me.pnlDelimiter.Controls.Add(Me.Delim0)
+            Me.pnlDelimiter.Controls.Add(Me.Delim3)
+            Me.pnlDelimiter.Controls.Add(Me.DelimOtherText)
+            Me.pnlDelimiter.Controls.Add(Me.Delim2)
+            Me.pnlDelimiter.Controls.Add(Me.Delim5)
+            Me.pnlDelimiter.Dock = System.Windows.Forms.DockStyle.Top
+            Me.pnlDelimiter.Location = New System.Drawing.Point(11, 141)
+            Me.pnlDelimiter.Name = StringTable2.GetText(173852)
+            Me.pnlDelimiter.Size = New System.Drawing.Size(651, 121)
+            Me.pnlDelimiter.TabIndex = 2
             '
             'Label1
             '
@@ -721,95 +730,95 @@ Namespace Charting
             Me.Label1.TabIndex = 101
             Me.Label1.Text = StringTable2.GetText(274853)
             '
-            'RadioButton4
+            'Delim4
             '
-            Me.RadioButton4.AutoSize = True
-            Me.RadioButton4.Location = New System.Drawing.Point(124, 26)
-            Me.RadioButton4.Margin = New System.Windows.Forms.Padding(5)
-            Me.RadioButton4.Name = StringTable2.GetText(274978)
-            Me.RadioButton4.Size = New System.Drawing.Size(102, 20)
-            Me.RadioButton4.TabIndex = 3
-            Me.RadioButton4.Text = StringTable2.GetText(275001)
-            Me.RadioButton4.UseVisualStyleBackColor = True
+            Me.Delim4.AutoSize = True
+            Me.Delim4.Location = New System.Drawing.Point(124, 26)
+            Me.Delim4.Margin = New System.Windows.Forms.Padding(5)
+            Me.Delim4.Name = StringTable2.GetText(274978)
+            Me.Delim4.Size = New System.Drawing.Size(102, 20)
+            Me.Delim4.TabIndex = 3
+            Me.Delim4.Text = StringTable2.GetText(275001)
+            Me.Delim4.UseVisualStyleBackColor = True
             '
-            'RadioButtonDisplayRanks
+            'Delim1
             '
-            Me.RadioButtonDisplayRanks.AutoSize = True
-            Me.RadioButtonDisplayRanks.Location = New System.Drawing.Point(20, 53)
-            Me.RadioButtonDisplayRanks.Margin = New System.Windows.Forms.Padding(5)
-            Me.RadioButtonDisplayRanks.Name = StringTable2.GetText(174196)
-            Me.RadioButtonDisplayRanks.Size = New System.Drawing.Size(51, 20)
-            Me.RadioButtonDisplayRanks.TabIndex = 1
-            Me.RadioButtonDisplayRanks.Text = StringTable2.GetText(174209)
-            Me.RadioButtonDisplayRanks.UseVisualStyleBackColor = True
+            Me.Delim1.AutoSize = True
+            Me.Delim1.Location = New System.Drawing.Point(20, 53)
+            Me.Delim1.Margin = New System.Windows.Forms.Padding(5)
+            Me.Delim1.Name = StringTable2.GetText(174196)
+            Me.Delim1.Size = New System.Drawing.Size(51, 20)
+            Me.Delim1.TabIndex = 1
+            Me.Delim1.Text = StringTable2.GetText(174209)
+            Me.Delim1.UseVisualStyleBackColor = True
             '
-            'RadioButton1
+            'Delim0
             '
-            Me.RadioButton1.AutoSize = True
-            Me.RadioButton1.Checked = True
-            Me.RadioButton1.Location = New System.Drawing.Point(20, 26)
-            Me.RadioButton1.Margin = New System.Windows.Forms.Padding(5)
-            Me.RadioButton1.Name = StringTable2.GetText(174029)
-            Me.RadioButton1.Size = New System.Drawing.Size(73, 20)
-            Me.RadioButton1.TabIndex = 0
-            Me.RadioButton1.TabStop = True
-            Me.RadioButton1.Text = StringTable2.GetText(174046)
-            Me.RadioButton1.UseVisualStyleBackColor = True
+            Me.Delim0.AutoSize = True
+            Me.Delim0.Checked = True
+            Me.Delim0.Location = New System.Drawing.Point(20, 26)
+            Me.Delim0.Margin = New System.Windows.Forms.Padding(5)
+            Me.Delim0.Name = StringTable2.GetText(174029)
+            Me.Delim0.Size = New System.Drawing.Size(73, 20)
+            Me.Delim0.TabIndex = 0
+            Me.Delim0.TabStop = True
+            Me.Delim0.Text = StringTable2.GetText(174046)
+            Me.Delim0.UseVisualStyleBackColor = True
             '
-            'RadioButton3
+            'Delim3
             '
-            Me.RadioButton3.AutoSize = True
-            Me.RadioButton3.Location = New System.Drawing.Point(20, 80)
-            Me.RadioButton3.Margin = New System.Windows.Forms.Padding(5)
-            Me.RadioButton3.Name = StringTable2.GetText(174105)
-            Me.RadioButton3.Size = New System.Drawing.Size(64, 20)
-            Me.RadioButton3.TabIndex = 2
-            Me.RadioButton3.Text = StringTable2.GetText(174122)
-            Me.RadioButton3.UseVisualStyleBackColor = True
+            Me.Delim3.AutoSize = True
+            Me.Delim3.Location = New System.Drawing.Point(20, 80)
+            Me.Delim3.Margin = New System.Windows.Forms.Padding(5)
+            Me.Delim3.Name = StringTable2.GetText(174105)
+            Me.Delim3.Size = New System.Drawing.Size(64, 20)
+            Me.Delim3.TabIndex = 2
+            Me.Delim3.Text = StringTable2.GetText(174122)
+            Me.Delim3.UseVisualStyleBackColor = True
             '
-            'TextBoxGroup2Name
+            'DelimOtherText
             '
-            Me.TextBoxGroup2Name.Location = New System.Drawing.Point(199, 79)
-            Me.TextBoxGroup2Name.Margin = New System.Windows.Forms.Padding(5)
-            Me.TextBoxGroup2Name.Name = StringTable2.GetText(275026)
-            Me.TextBoxGroup2Name.Size = New System.Drawing.Size(49, 24)
-            Me.TextBoxGroup2Name.TabIndex = 6
+            Me.DelimOtherText.Location = New System.Drawing.Point(199, 79)
+            Me.DelimOtherText.Margin = New System.Windows.Forms.Padding(5)
+            Me.DelimOtherText.Name = StringTable2.GetText(275026)
+            Me.DelimOtherText.Size = New System.Drawing.Size(49, 24)
+            Me.DelimOtherText.TabIndex = 6
             '
-            'RadioButton6
+            'Delim2
             '
-            Me.RadioButton6.AutoSize = True
-            Me.RadioButton6.Location = New System.Drawing.Point(124, 80)
-            Me.RadioButton6.Margin = New System.Windows.Forms.Padding(5)
-            Me.RadioButton6.Name = StringTable2.GetText(174164)
-            Me.RadioButton6.Size = New System.Drawing.Size(66, 20)
-            Me.RadioButton6.TabIndex = 5
-            Me.RadioButton6.Text = StringTable2.GetText(275061)
-            Me.RadioButton6.UseVisualStyleBackColor = True
+            Me.Delim2.AutoSize = True
+            Me.Delim2.Location = New System.Drawing.Point(124, 80)
+            Me.Delim2.Margin = New System.Windows.Forms.Padding(5)
+            Me.Delim2.Name = StringTable2.GetText(174164)
+            Me.Delim2.Size = New System.Drawing.Size(66, 20)
+            Me.Delim2.TabIndex = 5
+            Me.Delim2.Text = StringTable2.GetText(275061)
+            Me.Delim2.UseVisualStyleBackColor = True
             '
-            'RadioButton5
+            'Delim5
             '
-            Me.RadioButton5.AutoSize = True
-            Me.RadioButton5.Location = New System.Drawing.Point(124, 53)
-            Me.RadioButton5.Margin = New System.Windows.Forms.Padding(5)
-            Me.RadioButton5.Name = StringTable2.GetText(174059)
-            Me.RadioButton5.Size = New System.Drawing.Size(88, 20)
-            Me.RadioButton5.TabIndex = 4
-            Me.RadioButton5.Text = StringTable2.GetText(174084)
-            Me.RadioButton5.UseVisualStyleBackColor = True
+            Me.Delim5.AutoSize = True
+            Me.Delim5.Location = New System.Drawing.Point(124, 53)
+            Me.Delim5.Margin = New System.Windows.Forms.Padding(5)
+            Me.Delim5.Name = StringTable2.GetText(174059)
+            Me.Delim5.Size = New System.Drawing.Size(88, 20)
+            Me.Delim5.TabIndex = 4
+            Me.Delim5.Text = StringTable2.GetText(174084)
+            Me.Delim5.UseVisualStyleBackColor = True
             '
-            'PanelNC4
+            'FileTypeFrame
             '
-            Me.PanelNC4.BackColor = System.Drawing.Color.Transparent
-            Me.PanelNC4.Controls.Add(Me.Label5)
-            Me.PanelNC4.Controls.Add(Me.RadioButtonDisplayData)
-            Me.PanelNC4.Controls.Add(Me.RadioButton2)
-            Me.PanelNC4.Controls.Add(Me.Label6)
-            Me.PanelNC4.Controls.Add(Me.Label7)
-            Me.PanelNC4.Dock = System.Windows.Forms.DockStyle.Top
-            Me.PanelNC4.Location = New System.Drawing.Point(11, 44)
-            Me.PanelNC4.Name = StringTable2.GetText(275076)
-            Me.PanelNC4.Size = New System.Drawing.Size(651, 97)
-            Me.PanelNC4.TabIndex = 1
+            Me.FileTypeFrame.BackColor = System.Drawing.Color.Transparent
+            Me.FileTypeFrame.Controls.Add(Me.Label5)
+            Me.FileTypeFrame.Controls.Add(Me.RadioButtonDisplayData)
+            Me.FileTypeFrame.Controls.Add(Me.RadioButton2)
+            Me.FileTypeFrame.Controls.Add(Me.Label6)
+            Me.FileTypeFrame.Controls.Add(Me.Label7)
+            Me.FileTypeFrame.Dock = System.Windows.Forms.DockStyle.Top
+            Me.FileTypeFrame.Location = New System.Drawing.Point(11, 44)
+            Me.FileTypeFrame.Name = StringTable2.GetText(275076)
+            Me.FileTypeFrame.Size = New System.Drawing.Size(651, 97)
+            Me.FileTypeFrame.TabIndex = 1
             '
             'Label5
             '
@@ -865,89 +874,117 @@ Namespace Charting
             Me.Label7.TabIndex = 6
             Me.Label7.Text = StringTable2.GetText(275430)
             '
-            'PanelNC5
+            'pnlOptions
             '
-            Me.PanelNC5.Controls.Add(Me.ButtonSelectAll)
-            Me.PanelNC5.Controls.Add(Me.ButtonClose)
-            Me.PanelNC5.Controls.Add(Me.ButtonSelectNone)
-            Me.PanelNC5.Controls.Add(Me.ButtonReset)
-            Me.PanelNC5.Dock = System.Windows.Forms.DockStyle.Bottom
-            Me.PanelNC5.Location = New System.Drawing.Point(5, 1519)
-            Me.PanelNC5.Name = StringTable2.GetText(43882)
-            Me.PanelNC5.Size = New System.Drawing.Size(675, 45)
-            Me.PanelNC5.TabIndex = 2
+            Me.pnlOptions.Controls.Add(Me.btnCancel)
+            Me.pnlOptions.Controls.Add(Me.btnBack)
+            Me.pnlOptions.Controls.Add(Me.btnNext)
+            Me.pnlOptions.Controls.Add(Me.btnFinish)
+            Me.pnlOptions.Dock = System.Windows.Forms.DockStyle.Bottom
+            Me.pnlOptions.Location = New System.Drawing.Point(5, 1519)
+            Me.pnlOptions.Name = StringTable2.GetText(43882)
+            Me.pnlOptions.Size = New System.Drawing.Size(675, 45)
+            Me.pnlOptions.TabIndex = 2
             '
-            'ButtonClose
+            'btnBack
             '
-            Me.ButtonClose.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-            Me.ButtonClose.Location = New System.Drawing.Point(365, 5)
-            Me.ButtonClose.Margin = New System.Windows.Forms.Padding(5)
-            Me.ButtonClose.Name = StringTable2.GetText(275553)
-            Me.ButtonClose.Size = New System.Drawing.Size(100, 35)
-            Me.ButtonClose.TabIndex = 19
-            Me.ButtonClose.Text = StringTable2.GetText(275568)
-            Me.ButtonClose.UseVisualStyleBackColor = True
+            Me.btnBack.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+            Me.btnBack.Location = New System.Drawing.Point(365, 5)
+            Me.btnBack.Margin = New System.Windows.Forms.Padding(5)
+            Me.btnBack.Name = StringTable2.GetText(275553)
+            Me.btnBack.Size = New System.Drawing.Size(100, 35)
+            Me.btnBack.TabIndex = 19
+            Me.btnBack.Text = StringTable2.GetText(275568)
+            Me.btnBack.UseVisualStyleBackColor = True
             '
-            'ButtonReset
+            'btnFinish
             '
-            Me.ButtonReset.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-            Me.ButtonReset.Location = New System.Drawing.Point(575, 5)
-            Me.ButtonReset.Margin = New System.Windows.Forms.Padding(5)
-            Me.ButtonReset.Name = StringTable2.GetText(275583)
-            Me.ButtonReset.Size = New System.Drawing.Size(100, 35)
-            Me.ButtonReset.TabIndex = 21
-            Me.ButtonReset.Text = StringTable2.GetText(275602)
-            Me.ButtonReset.UseVisualStyleBackColor = True
+            Me.btnFinish.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+            Me.btnFinish.Location = New System.Drawing.Point(575, 5)
+            Me.btnFinish.Margin = New System.Windows.Forms.Padding(5)
+            Me.btnFinish.Name = StringTable2.GetText(275583)
+            Me.btnFinish.Size = New System.Drawing.Size(100, 35)
+            Me.btnFinish.TabIndex = 21
+            Me.btnFinish.Text = StringTable2.GetText(275602)
+            Me.btnFinish.UseVisualStyleBackColor = True
+            '
+            'pnlDataTypes, pnlMissingCodes, pnlLabelOptions, OptionsFrame, BrowsePanel, FixedByPositionFrame, FileFormatFrame, OptionsPicture
+            '
+            Me.OptionsFrame.Controls.Add(Me.OptionsPicture)
+            Me.OptionsPicture.Dock = System.Windows.Forms.DockStyle.Left
+            Me.OptionsPicture.Name = "OptionsPicture"
+            Me.OptionsPicture.TabStop = False
+            For Each Frame As System.Windows.Forms.Control In New System.Windows.Forms.Control() {Me.pnlDataTypes, Me.pnlMissingCodes, Me.pnlLabelOptions, Me.OptionsFrame, Me.BrowsePanel, Me.FixedByPositionFrame, Me.FileFormatFrame}
+                Frame.Dock = System.Windows.Forms.DockStyle.Top
+                Frame.Height = 60
+                Frame.Visible = False
+                Me.pnlInstructions.Controls.Add(Frame)
+            Next
+            Me.pnlDataTypes.Name = "pnlDataTypes"
+            Me.pnlMissingCodes.Name = "pnlMissingCodes"
+            Me.pnlLabelOptions.Name = "pnlLabelOptions"
+            Me.OptionsFrame.Name = "OptionsFrame"
+            Me.BrowsePanel.Name = "BrowsePanel"
+            Me.FixedByPositionFrame.Name = "FixedByPositionFrame"
+            Me.FileFormatFrame.Name = "FileFormatFrame"
+            '
+            'GraphsBox
+            '
+            Me.GraphsBox.AutoSize = True
+            Me.GraphsBox.Location = New System.Drawing.Point(270, 1)
+            Me.GraphsBox.Name = "GraphsBox"
+            Me.GraphsBox.Visible = False
+            Me.pnlSheets.Controls.Add(Me.GraphsBox)
             '
             'ImportForm
             '
-            Me.AcceptButton = Me.ButtonSelectNone
+            Me.AcceptButton = Me.btnNext
             Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
             Me.BackColor = System.Drawing.Color.WhiteSmoke
-            Me.CancelButton = Me.ButtonSelectAll
+            Me.CancelButton = Me.btnCancel
             Me.ClientSize = New System.Drawing.Size(685, 1564)
-            Me.Controls.Add(Me.PanelFormBack)
+            Me.Controls.Add(Me.pnlFormBack)
             Me.MinimizeBox = False
             Me.Name = StringTable2.GetText(275617)
             Me.ShowIcon = False
             Me.ShowInTaskbar = False
             Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
             Me.Text = StringTable2.GetText(275634)
-            Me.PanelFormBack.ResumeLayout(False)
+            Me.pnlFormBack.ResumeLayout(False)
             Me.PanelBlueBorder2.ResumeLayout(False)
-            Me.PanelLabelTop2.ResumeLayout(False)
-            Me.PanelLabelTop2.PerformLayout()
-            Me.PanelHeadingUnderlineTop1.ResumeLayout(False)
-            Me.PanelHeadingUnderlineTop1.PerformLayout()
+            Me.pnlInstructions.ResumeLayout(False)
+            Me.pnlInstructions.PerformLayout()
+            Me.pnlFirstLine.ResumeLayout(False)
+            Me.pnlFirstLine.PerformLayout()
             Me.TableLayoutPanel1.ResumeLayout(False)
             Me.TableLayoutPanel1.PerformLayout()
-            Me.PanelVariance.ResumeLayout(False)
-            Me.PanelVariance.PerformLayout()
-            Me.PanelBlueBorder3.ResumeLayout(False)
+            Me.pnlEncoding.ResumeLayout(False)
+            Me.pnlEncoding.PerformLayout()
+            Me.ImportSpreadPanel.ResumeLayout(False)
             CType(Me.PreviewSpread, System.ComponentModel.ISupportInitialize).EndInit()
-            CType(Me.PreviewSpread_Sheet1, System.ComponentModel.ISupportInitialize).EndInit()
-            Me.Panel1.ResumeLayout(False)
-            Me.Panel1.PerformLayout()
-            Me.PanelNC1.ResumeLayout(False)
-            Me.PanelNC1.PerformLayout()
+            CType(Me.PreviewSheet, System.ComponentModel.ISupportInitialize).EndInit()
+            Me.pnlSelectColumns.ResumeLayout(False)
+            Me.pnlSelectColumns.PerformLayout()
+            Me.pnlColumnNames.ResumeLayout(False)
+            Me.pnlColumnNames.PerformLayout()
             Me.PanelProgressBar.ResumeLayout(False)
             Me.PanelProgressBar.PerformLayout()
-            Me.PanelHeadingUnderlineTop4.ResumeLayout(False)
-            Me.PanelHeadingUnderlineTop4.PerformLayout()
-            Me.PanelBlueBorder6.ResumeLayout(False)
-            Me.PanelInterpretationPicture.ResumeLayout(False)
-            CType(Me.PictureBox1, System.ComponentModel.ISupportInitialize).EndInit()
-            Me.PanelMethod.ResumeLayout(False)
-            Me.PanelMethod.PerformLayout()
-            Me.PanelHeadingUnderlineTop6.ResumeLayout(False)
-            Me.PanelHeadingUnderlineTop6.PerformLayout()
-            Me.PanelNC2.ResumeLayout(False)
-            Me.PanelNC2.PerformLayout()
-            Me.PanelNC3.ResumeLayout(False)
-            Me.PanelNC3.PerformLayout()
-            Me.PanelNC4.ResumeLayout(False)
-            Me.PanelNC4.PerformLayout()
-            Me.PanelNC5.ResumeLayout(False)
+            Me.pnlPreview.ResumeLayout(False)
+            Me.pnlPreview.PerformLayout()
+            Me.PanelBlueBorder1.ResumeLayout(False)
+            Me.LineNumberPanel.ResumeLayout(False)
+            CType(Me.LineNumberPicture, System.ComponentModel.ISupportInitialize).EndInit()
+            Me.pnlSheets.ResumeLayout(False)
+            Me.pnlSheets.PerformLayout()
+            Me.pnlTextOptions.ResumeLayout(False)
+            Me.pnlTextOptions.PerformLayout()
+            Me.pnlFieldWidths.ResumeLayout(False)
+            Me.pnlFieldWidths.PerformLayout()
+            Me.pnlDelimiter.ResumeLayout(False)
+            Me.pnlDelimiter.PerformLayout()
+            Me.FileTypeFrame.ResumeLayout(False)
+            Me.FileTypeFrame.PerformLayout()
+            Me.pnlOptions.ResumeLayout(False)
             Me.ResumeLayout(False)
 
         End Sub
