@@ -224,11 +224,11 @@ Partial Friend NotInheritable Class ImportForm
                         If .ImportVar(x) > PreviewSheet.ColumnCount Then
                             Exit For
                         End If
-                        If ExportHelpers.GetFieldType(CStr(PreviewSheet.Columns(.ImportVar(x) - 1).Tag)) <> ValueModule.DataKind.Ascending2 Then
+                        If ExportHelpers.FileColumnStringTypes(CStr(PreviewSheet.Columns(.ImportVar(x) - 1).Tag)) <> ValueModule.DataKind.Ascending2 Then
                             .NumSpecialDataTypes += 1
                             .SDTNewVarNo(.NumSpecialDataTypes) = x
                             .SDTOrigVarNo(.NumSpecialDataTypes) = .ImportVar(x)
-                            .SDTDataType(.NumSpecialDataTypes) = ExportHelpers.GetFieldType(CStr(PreviewSheet.Columns(.ImportVar(x) - 1).Tag))
+                            .SDTDataType(.NumSpecialDataTypes) = ExportHelpers.FileColumnStringTypes(CStr(PreviewSheet.Columns(.ImportVar(x) - 1).Tag))
                         End If
                     Next x
                     ' The arrays are shrunk to the count found and stay 1-based.
@@ -307,7 +307,7 @@ Partial Friend NotInheritable Class ImportForm
             If e.Row <= 1 Then 'In the first two rows
                 If TypeOf e.EditingControl Is FarPoint.Win.FpCheckBox Then
                     m = CType(e.EditingControl, FarPoint.Win.FpCheckBox).Checked
-                    ConfigureColumn(e.Column + 1, m, ExportHelpers.GetFieldType(CStr(PreviewSheet.Columns(e.Column).Tag)), True)
+                    ConfigureColumn(e.Column + 1, m, ExportHelpers.FileColumnStringTypes(CStr(PreviewSheet.Columns(e.Column).Tag)), True)
                 End If
             End If
         End If

@@ -13,10 +13,10 @@ Partial Friend NotInheritable Class ImportForm
             StringTable2.GetText(283259), StringTable2.GetText(283294), StringTable2.GetText(283333), StringTable2.GetText(283384), StringTable2.GetText(283427), StringTable2.GetText(283460), StringTable2.GetText(283497), StringTable2.GetText(283536), StringTable2.GetText(283579), StringTable2.GetText(283612), _
             StringTable2.GetText(283649), StringTable2.GetText(283680), StringTable2.GetText(283741), StringTable2.GetText(283796), StringTable2.GetText(283857)}
 
-        CType(GetNameFormatCombo(), ComboBox).Items.AddRange(nameOptions)
+        EncodingComboBox.Items.AddRange(nameOptions)
         ' The saved index must lie between -1 and 64, or setting SelectedIndex throws
         ' ArgumentOutOfRangeException.
-        CType(GetNameFormatCombo(), ComboBox).SelectedIndex = ReportSettings.NameFormatIndex
+        EncodingComboBox.SelectedIndex = ReportSettings.EncodingIndex
     End Sub
 
     Private Sub LoadFileData()
@@ -142,11 +142,11 @@ Partial Friend NotInheritable Class ImportForm
             If Not preview Then
                 ' Layout is resumed around Tick and then suspended again, so the grid stays
                 ' suspended while rows are loaded.
-                AppContext.ChartFormFactory.ActiveForm().DataGrid().ResumeLayout()
+                AppContext.ChartFormFactory.ActiveForm().FpSpread1.ResumeLayout()
                 AppHelpers.Tick()
-                AppContext.ChartFormFactory.ActiveForm().DataGrid().SuspendLayout()
+                AppContext.ChartFormFactory.ActiveForm().FpSpread1.SuspendLayout()
                 Dim opened As Boolean = _dataReader.Open(FileHelpers.StorageFormat.TextFile, _filePath, False)
-                AppContext.ChartFormFactory.ActiveForm().SetColumnCount(_columnCount, 256)
+                AppContext.ChartFormFactory.ActiveForm().EnsureColumnCount(_columnCount, 256)
                 For outerIndex = 1 To ImportInfo.VarNamesRow
                     For lineIndex = 1 To ImportInfo.LinesPerObs
                         _dataReader.ReadLine(lineText)

@@ -167,7 +167,7 @@ Partial Friend NotInheritable Class ImportForm
             ' number.
             If ImportInfo.VarNamesRow = 0 Then
                 For varNum = 1 To _columnCount
-                    _variables(varNum).VarName = StringTable2.GetText(2584) & CStr(varNum)
+                    _variables(varNum).Name = StringTable2.GetText(2584) & CStr(varNum)
                 Next
             Else
 
@@ -180,7 +180,7 @@ Partial Friend NotInheritable Class ImportForm
                     ' order in which _columnCount counted the variables.
                     For fieldNum = 1 To _columnWidths(obsLine)
                         varCounter = varCounter + 1
-                        _variables(varCounter).VarName = Trim(Mid(lineText, _columnBreaks(obsLine, fieldNum), _fieldLengths(obsLine, fieldNum)))
+                        _variables(varCounter).Name = Trim(Mid(lineText, _columnBreaks(obsLine, fieldNum), _fieldLengths(obsLine, fieldNum)))
                     Next
                 Next
             End If
@@ -212,9 +212,9 @@ Partial Friend NotInheritable Class ImportForm
             If (Not preview) Then
 
                 'Re-Read the entire file and import only those variables ImportVar
-                AppContext.ChartFormFactory.ActiveForm.Spreadsheet.ResumeLayout()
+                AppContext.ChartFormFactory.ActiveForm.FpSpread1.ResumeLayout()
                 AppHelpers.Tick()
-                AppContext.ChartFormFactory.ActiveForm.Spreadsheet.SuspendLayout()
+                AppContext.ChartFormFactory.ActiveForm.FpSpread1.SuspendLayout()
 
                 _dataReader.Open(FileHelpers.StorageFormat.Text, _filePath, False)
                 Cursor.Current = Cursors.WaitCursor
@@ -233,7 +233,7 @@ Partial Friend NotInheritable Class ImportForm
                 'Loop until as many Observations as possible are read
                 'Obs are stored in columns, variables in rows
                 obsCount = 0      'count of number of obs read
-                AppContext.ChartFormFactory.ActiveForm.SetColumnCount(_columnCount, 256)
+                AppContext.ChartFormFactory.ActiveForm.EnsureColumnCount(_columnCount, 256)
                 ' The body runs at least once, since the end-of-file test is at the bottom.
                 Do
                     obsCount = obsCount + 1

@@ -103,7 +103,7 @@ Namespace Charting
 				.Items = New String() {StringTable2.GetText(24269), StringTable2.GetText(45174), StringTable2.GetText(275737)}
 			End With
 
-			PreviewSpread.Skin = AppContext.ChartFormFactory.ActiveForm.GridSpread.Skin
+			PreviewSpread.Skin = AppContext.ChartFormFactory.ActiveForm.FpSpread1.Skin
 
 			With PreviewSheet
 				.DefaultStyle.Font = PreviewSpread.Font

@@ -11,7 +11,7 @@ Partial Friend NotInheritable Class ImportForm
 		Try
 			Cursor.Current = Cursors.WaitCursor
 			_columnCount = 0
-			ExportHelpers.ShowProgress(StringTable2.GetText(276795), False, True)
+			ExportHelpers.ShowStatus(StringTable2.GetText(276795), False, True)
 			Select Case ImportInfo.Type
 				Case ValueModule._FileList.ASCII_Fixed
 					LoadFile2()
@@ -117,7 +117,7 @@ Partial Friend NotInheritable Class ImportForm
 					PreviewSpread.ShowActiveCell(FarPoint.Win.Spread.VerticalPosition.Top, FarPoint.Win.Spread.HorizontalPosition.Left)
 
 					For col = 1 To .ColumnCount
-						Me.ConfigureColumn(col, CStr(.Columns(col - 1).Tag), False)
+						Me.ConfigureColumn(col, ExportHelpers.IsColumnSelected(CStr(.Columns(col - 1).Tag)), ExportHelpers.FileColumnStringTypes(CStr(.Columns(col - 1).Tag)), False)
 
 						For row = 1 To MaxPreviewRows
 							If _cellData(row, col) IsNot Nothing Then
@@ -130,8 +130,8 @@ Partial Friend NotInheritable Class ImportForm
 
 						.Columns(col - 1).Width = ExportHelpers.AutoFitColumnWidth(PreviewSheet, col, False, True, WidthPadding) + 15
 					Next col
-					SetUpVarGrid(0)
-					VarInfoSetUpGrid(0)
+					ShowColumnInfo(0)
+					SelectColumnType(0)
 				Else
 					PreviewSpread.SelectionBlockOptions = FarPoint.Win.Spread.SelectionBlockOptions.None
 					.ClearSelection()

@@ -18,7 +18,7 @@ Partial Friend NotInheritable Class ImportForm
                 enC = stC + .Models.Selection(i - 1).ColumnCount - 1
                 For j As Integer = stC To enC
                     ' Each column's type comes from the text stored in its Tag.
-                    ConfigureColumn(j + 1, r, ExportHelpers.GetFieldType(CStr(.Columns(j).Tag)), True)
+                    ConfigureColumn(j + 1, r, ExportHelpers.FileColumnStringTypes(CStr(.Columns(j).Tag)), True)
                 Next
             Next
         End With
@@ -138,7 +138,7 @@ Partial Friend NotInheritable Class ImportForm
     ''' d True means an update of existing data, which changes only the status prefix.
     ''' </summary>
     Friend Sub RunImport(Optional ByVal d As Boolean = False)
-        AppContext.ChartFormFactory.ActiveForm().UpdatingMatrices = True
+        AppContext.ChartFormFactory.ActiveForm().IsLoadingFile = True
         _isUpdating = d
 
         If _isUpdating Then
@@ -148,29 +148,29 @@ Partial Friend NotInheritable Class ImportForm
         End If
         HasError = False
 
-        AppContext.ChartFormFactory.ActiveForm().DataGrid().SuspendLayout()
+        AppContext.ChartFormFactory.ActiveForm().FpSpread1.SuspendLayout()
         Try
-            SS(_statusPrefix & StringTable2.GetText(279491))
+            ShowStatus(_statusPrefix & StringTable2.GetText(279491))
             ' A source that LoadImportSource has already read is not read again.
             If Not _isLoading Then LoadImportSource()
 
             ImportData()
 
             If Not HasError Then
-                ExportHelpers.ShowProgress(_statusPrefix & StringTable2.GetText(279516), False, True)
+                ExportHelpers.ShowStatus(_statusPrefix & StringTable2.GetText(279516), False, True)
             Else
-                ExportHelpers.ShowProgress(_statusPrefix & StringTable2.GetText(267634), False, True)
+                ExportHelpers.ShowStatus(_statusPrefix & StringTable2.GetText(267634), False, True)
             End If
         Catch ex As Exception
-            ExportHelpers.ShowProgress(_statusPrefix & StringTable2.GetText(267634), False, True)
+            ExportHelpers.ShowStatus(_statusPrefix & StringTable2.GetText(267634), False, True)
             HasError = True
         End Try
 
-        AppContext.ChartFormFactory.ActiveForm().DataGrid().ResumeLayout()
-        AppContext.ChartFormFactory.ActiveForm().VariableGrid().ResumeLayout()
+        AppContext.ChartFormFactory.ActiveForm().FpSpread1.ResumeLayout()
+        AppContext.ChartFormFactory.ActiveForm().FpSpread2.ResumeLayout()
         Cursor.Current = Cursors.Default
         ' UpdatingMatrices is cleared on every path because exceptions are caught above.
-        AppContext.ChartFormFactory.ActiveForm().UpdatingMatrices = False
+        AppContext.ChartFormFactory.ActiveForm().IsLoadingFile = False
     End Sub
 
     Private Sub LoadImportSource()
@@ -179,7 +179,7 @@ Partial Friend NotInheritable Class ImportForm
         Try
             HasError = False
             _columnCount = 0
-            SS(_statusPrefix & StringTable2.GetText(279559))
+            ShowStatus(_statusPrefix & StringTable2.GetText(279559))
 
             Select Case ImportInfo.Type
                 Case ValueModule._FileList.ASCII_Fixed
@@ -206,7 +206,7 @@ Partial Friend NotInheritable Class ImportForm
 
                             BuildTableList() 'update the placeholder listbox
                             For i = 1 To ImportInfo.NumTablesImported
-                                SS(_statusPrefix & StringTable2.GetText(279592) & ImportInfo.TablesImportedName(i - 1))
+                                ShowStatus(_statusPrefix & StringTable2.GetText(279592) & ImportInfo.TablesImportedName(i - 1))
                                 LoadSheet(ImportInfo.TablesImported(i - 1))
                             Next i
 
@@ -274,9 +274,9 @@ Partial Friend NotInheritable Class ImportForm
         Try
             If Not HasError Then
                 AppContext.ChartFormFactory.ActiveForm().ResetWorkbook()
-                ExportHelpers.ShowProgress(_statusPrefix & StringTable2.GetText(279609), False, True)
-                SS(_statusPrefix & StringTable2.GetText(279609))
-                AppContext.ChartFormFactory.ActiveForm().DataGrid().SuspendLayout()
+                ExportHelpers.ShowStatus(_statusPrefix & StringTable2.GetText(279609), False, True)
+                ShowStatus(_statusPrefix & StringTable2.GetText(279609))
+                AppContext.ChartFormFactory.ActiveForm().FpSpread1.SuspendLayout()
 
                 ' From here _columnCount counts the variables to import, not the columns in the
                 ' file.
@@ -295,17 +295,17 @@ Partial Friend NotInheritable Class ImportForm
                         Exit Try
                     End If
 
-                    AppContext.ChartFormFactory.ActiveForm().InitVariables(_columnCount, 256)
-                    SS(_statusPrefix & StringTable2.GetText(279792))
+                    AppContext.ChartFormFactory.ActiveForm().EnsureColumnCount(_columnCount, 256)
+                    ShowStatus(_statusPrefix & StringTable2.GetText(279792))
 
                     ' _variables is one-based after the compaction in LoadImportSource.
                     For i = 1 To _columnCount
                         ExportHelpers.ApplyCellChange(Trim(_variables(i).Name), ImportSettings.VariableField.Column2, i)
                         ExportHelpers.ApplyCellChange(Trim(_variables(i).Label), ImportSettings.VariableField.ColumnHeader2, i)
-                        ExportHelpers.ApplyCellChange(GetColumnSpan(i), ImportSettings.VariableField.ColumnSpan, i)
+                        ExportHelpers.ApplyCellChange(GetColumnKind(i), ImportSettings.VariableField.ColumnSpan, i)
                         ExportHelpers.ApplyCellChange(Trim(_variables(i).NValue), ImportSettings.VariableField.Row2, i)
                     Next i
-                    AppContext.ChartFormFactory.ActiveForm().DataGrid().SuspendLayout()
+                    AppContext.ChartFormFactory.ActiveForm().FpSpread1.SuspendLayout()
 
                     Select Case ImportInfo.Type
                         Case ValueModule._FileList.ASCII_Fixed
@@ -335,7 +335,7 @@ Partial Friend NotInheritable Class ImportForm
                 b = False
                 ExportHelpers.CheckDataEntry(b)
 
-                SS(_statusPrefix & StringTable2.GetText(279835))
+                ShowStatus(_statusPrefix & StringTable2.GetText(279835))
                 AutoFitColumns()
                 AppContext.ChartFormFactory.ActiveForm().CompatibilityFlag = 1
             End If
@@ -347,7 +347,7 @@ Partial Friend NotInheritable Class ImportForm
         End Try
 
         ' The data grid layout is resumed whether or not the import failed.
-        AppContext.ChartFormFactory.ActiveForm().DataGrid().ResumeLayout()
+        AppContext.ChartFormFactory.ActiveForm().FpSpread1.ResumeLayout()
     End Sub
 
 End Class

@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class ImportForm
             If (ImportInfo.Type = ValueModule._FileList.Standard) Then
 
                 If (Not d) Then
-                    AppContext.ChartFormFactory.ActiveForm().GetGrid().SuspendLayout()
+                    AppContext.ChartFormFactory.ActiveForm().FpSpread1.SuspendLayout()
                     ImportTable(ImportInfo.Name(0), 0, 0, False)
                     ' The later steps assume the first table loaded, so a failure stops here.
                     If (HasError) Then Exit Sub
@@ -70,7 +70,7 @@ Partial Friend NotInheritable Class ImportForm
                     ' The file is copied first, and reading then works on _lines(0) rather than on
                     ' the given path. A non-zero result aborts the import.
                     StatTransferNative.CopyOrReplaceFile(1, _lines(0), _lines(1), result)
-                    AppContext.ChartFormFactory.ActiveForm().GetGrid().SuspendLayout()
+                    AppContext.ChartFormFactory.ActiveForm().FpSpread1.SuspendLayout()
 
                     If (result <> 0) Then
                         HasError = True
@@ -100,8 +100,8 @@ Partial Friend NotInheritable Class ImportForm
                     ' start the data at 512. One row is 3 cells, or 24 bytes with 8-byte cells.
                     Sheet.DataOffset = (Sheet.VariableCount + 1) * Sheet.HeaderRecordSize
                     Sheet.RowSize = Sheet.VariableCount * Sheet.CellSize
-                    AppContext.ChartFormFactory.ActiveForm().EnsureColumns(Sheet.VariableCount, 256)
-                    AppContext.ChartFormFactory.ActiveForm().EnsureRows(Sheet.RowCount, 1000)
+                    AppContext.ChartFormFactory.ActiveForm().EnsureColumnCount(Sheet.VariableCount, 256)
+                    AppContext.ChartFormFactory.ActiveForm().EnsureRowCount(Sheet.RowCount, 1000)
                     StatTransferNative.OpenDataFile(Sheet)
                     ' The array is sized from 0 so that varInfos(i) holds variable number i.
                     ReDim varInfos(0 To Sheet.VariableCount)
@@ -129,7 +129,7 @@ Partial Friend NotInheritable Class ImportForm
                             ' The position in ImportVar, not the variable number, picks the target
                             ' column.
                             index = Array.IndexOf(ImportInfo.ImportVar, i)
-                            varInfos(i).DataType = GetImportType(index)
+                            varInfos(i).DataType = GetColumnKind(index)
                             WriteVarInfo(index, varInfos(i), True)
                         End If
                     Next i
@@ -152,10 +152,10 @@ Partial Friend NotInheritable Class ImportForm
 
                     ' Layout resumes briefly so the grid can catch up before the rows are read
                     ' with layout suspended again.
-                    AppContext.ChartFormFactory.ActiveForm().GetGrid().ResumeLayout()
+                    AppContext.ChartFormFactory.ActiveForm().FpSpread1.ResumeLayout()
 
                     AppHelpers.Tick()
-                    AppContext.ChartFormFactory.ActiveForm().GetGrid().SuspendLayout()
+                    AppContext.ChartFormFactory.ActiveForm().FpSpread1.SuspendLayout()
                     ReadSheet(False)
 
                     AppContext.ChartFormFactory.ActiveForm().CompatibilityFlag = 2

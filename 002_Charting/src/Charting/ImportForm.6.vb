@@ -13,13 +13,13 @@ Partial Friend NotInheritable Class ImportForm
 		'column, then load each value label list from its columns.
 
 		For columnIndex = 1 To ReportSettings.SortColumnIndex
-			cellText = CStr(ExportHelpers.GetCellValue(AppContext.ChartFormFactory.ActiveForm().HeaderSheet(), 5, columnIndex))
+			cellText = CStr(ExportHelpers.GetCellValue(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, 5, columnIndex))
 			If cellText <> "" Then
 				' Entries containing this marker are only echoed to row 4. Other entries are
 				' compared in upper case with UpperColumnLabels to find the data column that holds
 				' their values.
 				If InStr(cellText, StringTable2.GetText(172067)) Then
-					AppContext.ChartFormFactory.ActiveForm().HeaderSheet().SetValue(4, columnIndex - 1, StringTable2.GetText(280113) & cellText & StringTable2.GetText(36886))
+					AppContext.ChartFormFactory.ActiveForm().VarInfoSheet.SetValue(4, columnIndex - 1, StringTable2.GetText(280113) & cellText & StringTable2.GetText(36886))
 				Else 'store the unique value labels
 
 					For listIndex = 1 To ReportSettings.SortColumnIndex
@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class ImportForm
 							Exit For
 						End If
 					Next
-					AppContext.ChartFormFactory.ActiveForm().HeaderSheet().SetValue(4, columnIndex - 1, StringTable2.GetText(175446) & cellText & StringTable2.GetText(36886))
+					AppContext.ChartFormFactory.ActiveForm().VarInfoSheet.SetValue(4, columnIndex - 1, StringTable2.GetText(175446) & cellText & StringTable2.GetText(36886))
 				End If
 			End If
 		Next
@@ -43,22 +43,22 @@ Partial Friend NotInheritable Class ImportForm
 				If labelColumns(listIndex) <> labelColumns(listIndex - 1) Then
 					'Set up the value labels
 					LabelHelpers.AddValueLabelList(ReportSettings.ColumnLabels(labelColumns(listIndex)))
-					Dim dataRowCount As Integer = AppContext.ChartFormFactory.ActiveForm().DataSheet().NonEmptyRowCount
+					Dim dataRowCount As Integer = AppContext.ChartFormFactory.ActiveForm().DataSheet.NonEmptyRowCount
 					labelCount = ExportHelpers.FindLastFilledRow(labelColumns(listIndex), dataRowCount)
 					Dim labelColumn As Integer = labelColumns(listIndex) + 1
-					Dim labelDataRowCount As Integer = AppContext.ChartFormFactory.ActiveForm().DataSheet().NonEmptyRowCount
+					Dim labelDataRowCount As Integer = AppContext.ChartFormFactory.ActiveForm().DataSheet.NonEmptyRowCount
 					labelRowCount = ExportHelpers.FindLastFilledRow(labelColumn, labelDataRowCount)
 					' Only rows filled in both the value column and the label column beside it are
 					' loaded. 10 values with 8 labels give 8 entries.
 					labelCount = MathHelper.Min(labelCount, labelRowCount)
-					With AppContext.ChartFormFactory.ActiveForm().ValueLabelSet.Lists(AppContext.ChartFormFactory.ActiveForm().ValueLabelSet.CurrentList)
+					With AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelLists(AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelCount)
 						.NumValueLabels = labelCount
 						' Values and Labels are filled from index 1, and slot 0 is left empty.
 						ReDim .Values(labelCount)
 						ReDim .Labels(labelCount)
 						For rowIndex = 1 To labelCount
-							.Values(rowIndex) = CStr(ExportHelpers.GetCellValue(AppContext.ChartFormFactory.ActiveForm().DataSheet(), rowIndex, labelColumns(listIndex)))
-							.Labels(rowIndex) = CStr(ExportHelpers.GetCellValue(AppContext.ChartFormFactory.ActiveForm().DataSheet(), rowIndex, labelColumns(listIndex) + 1))
+							.Values(rowIndex) = CStr(ExportHelpers.GetCellValue(AppContext.ChartFormFactory.ActiveForm().DataSheet, rowIndex, labelColumns(listIndex)))
+							.Labels(rowIndex) = CStr(ExportHelpers.GetCellValue(AppContext.ChartFormFactory.ActiveForm().DataSheet, rowIndex, labelColumns(listIndex) + 1))
 						Next
 					End With
 				End If
@@ -78,7 +78,7 @@ Partial Friend NotInheritable Class ImportForm
 			ExportHelpers.ReadVarInfoField(ImportSettings.VariableField.Header2, columnIndex, varInfo)
 
 			If varInfo.Transform <> "" Then
-				AppContext.ChartFormFactory.ActiveForm().RefreshSheets(False, False)
+				AppContext.ChartFormFactory.ActiveForm().RefreshIfLoaded()
 				upperTransform = UCase(varInfo.Transform)
 				' The transform is uppercased before its first six characters are compared, so the
 				' prefix matches in any case.
@@ -324,7 +324,7 @@ Partial Friend NotInheritable Class ImportForm
 
 			filesOpen = 0
 			'Open the database
-			If StatTransferNative.OpenInputFile(envHandle, ImportInfo.Type, StatTransferNative.ToAnsiBytes(CStr(_filePath))) = -1 Then
+			If StatTransferNative.OpenInputFile(envHandle, ImportInfo.Type, StatTransferNative.ToCString(CStr(_filePath))) = -1 Then
 				' A 255-space buffer is passed for the message and trimmed afterwards. An empty
 				' result falls back to the generic message.
 				messageText = Space(255)

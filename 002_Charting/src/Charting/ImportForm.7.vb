@@ -22,14 +22,14 @@ Partial Friend NotInheritable Class ImportForm
             ' Set only after OpenEnvironment returns, so an exception there skips
             ' CloseEnvironment.
             fnum = 1
-            LogFile(_statusPrefix & StringTable2.GetText(280367))
+            ShowStatus(_statusPrefix & StringTable2.GetText(280367))
             NumType = 0
 
-            If StatTransferNative.OpenInputFile(fName, ImportInfo.Type, StatTransferNative.StringToBytes(_filePath)) = -1 Then
+            If StatTransferNative.OpenInputFile(fName, ImportInfo.Type, StatTransferNative.ToCString(_filePath)) = -1 Then
                 strError = Space(255)
                 errRet = StatTransferNative.CopyErrorMsg(fName, strError)
 
-                strError = LineParser.Trim255NULL(strError)
+                strError = LineParser.CleanText(strError)
                 Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
 
                 If Len(strError) > 0 Then
@@ -66,7 +66,7 @@ Partial Friend NotInheritable Class ImportForm
 
                 For col = 1 To a
                     If col Mod 20 = 0 Then
-                        LogFile(_statusPrefix & StringTable2.GetText(280408) & CStr(col))
+                        ShowStatus(_statusPrefix & StringTable2.GetText(280408) & CStr(col))
                     End If
 
                     varIndex = col - 1
@@ -76,8 +76,8 @@ Partial Friend NotInheritable Class ImportForm
                     ' leaking in.
                     BinaryData = New Byte(255) {}
                     ret = StatTransferNative.CopyVarName(fName, varIndex, BinaryData)
-                    strTemp2 = StatTransferNative.ByteToString(BinaryData)
-                    strTemp2 = LineParser.Trim255NULL(strTemp2)
+                    strTemp2 = StatTransferNative.FromCString(BinaryData)
+                    strTemp2 = LineParser.CleanText(strTemp2)
 
                     strTemp2 = Replace(strTemp2, StringTable2.GetText(50052), StringTable2.GetText(77092))
 
@@ -99,8 +99,8 @@ Partial Friend NotInheritable Class ImportForm
                     BinaryData = New Byte(32000) {}
                     ret = StatTransferNative.CopyVarLabel(fName, varIndex, BinaryData)
                     If ret > 0 Then
-                        strTemp1 = StatTransferNative.ByteToString(BinaryData)
-                        strTemp1 = LineParser.Trim255NULL(strTemp1)
+                        strTemp1 = StatTransferNative.FromCString(BinaryData)
+                        strTemp1 = LineParser.CleanText(strTemp1)
 
                         _variables(row).Label = Trim(Microsoft.VisualBasic.Left(strTemp1, ret))
                     Else

@@ -44,7 +44,7 @@ Partial Friend NotInheritable Class ImportForm
 
             If GetValues = False Then
 
-                SetImportStatus(_statusPrefix & StringTable2.GetText(280439))
+                ShowStatus(_statusPrefix & StringTable2.GetText(280439))
                 AppContext.ChartFormFactory.ActiveForm().GrdFrmLoadedFlag = False
 
                 EnvOpen = 0
@@ -63,7 +63,7 @@ Partial Friend NotInheritable Class ImportForm
                     End If
                 End If
                 FileOpen = 0
-                If StatTransferNative.OpenInputFile(iRc, ImportInfo.Type, StatTransferNative.StringToBytes(_filePath)) <> 0 Then
+                If StatTransferNative.OpenInputFile(iRc, ImportInfo.Type, StatTransferNative.ToCString(_filePath)) <> 0 Then
                     System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
                     MsgBox(StringTable2.GetText(280193))
                     HasError = True
@@ -127,8 +127,8 @@ Partial Friend NotInheritable Class ImportForm
                     CaseRename = 0
                 End If
 
-                SetImportStatus(_statusPrefix & StringTable2.GetText(280505))
-                AppContext.ChartFormFactory.ActiveForm().DataGrid.SuspendLayout()
+                ShowStatus(_statusPrefix & StringTable2.GetText(280505))
+                AppContext.ChartFormFactory.ActiveForm().FpSpread1.SuspendLayout()
 
                 Dim RowsRead As Integer
                 RowsRead = 0
@@ -140,9 +140,9 @@ Partial Friend NotInheritable Class ImportForm
                 Do While StatTransferNative.ReadRecord(iRc) = 0
                     _rowCount += 1
                     RowsRead += 1
-                    AppContext.ChartFormFactory.ActiveForm().SetPercentDone(RowsRead, 1000)
+                    AppContext.ChartFormFactory.ActiveForm().EnsureRowCount(RowsRead, 1000)
                     If RowsRead Mod rows = 0 Then
-                        SetImportStatus(_statusPrefix & StringTable2.GetText(279899) & CStr(RowsRead))
+                        ShowStatus(_statusPrefix & StringTable2.GetText(279899) & CStr(RowsRead))
                     End If
                     For Num1 = 1 To NumCols
                         ' Only columns listed in ImportInfo.ImportVar are stored, and empty cells
@@ -178,7 +178,7 @@ Partial Friend NotInheritable Class ImportForm
                     NumVar = StatTransferNative.GetNValueLabels(iRc, IX)
                     If NumVar < 1 Then Continue For
 
-                    SetImportStatus(_statusPrefix & StringTable2.GetText(280536) & CStr(X1))
+                    ShowStatus(_statusPrefix & StringTable2.GetText(280536) & CStr(X1))
                     With VLL
                         .NumValueLabels = NumVar
                         ' Both arrays hold NumVar + 1 slots. Entries 1..NumVar are filled and slot
@@ -192,8 +192,8 @@ Partial Friend NotInheritable Class ImportForm
                             ReDim aCB(MySS)
                             ReDim Cb(MySS)
                             Num1 = StatTransferNative.GetValueLabelExt(iRc, LabelIdx, CaseValue, aCB, Cb, MySS)
-                            LabelText = StatTransferNative.BytesToString(Cb)
-                            ValueText = StatTransferNative.BytesToString(aCB)
+                            LabelText = StatTransferNative.FromCString(Cb)
+                            ValueText = StatTransferNative.FromCString(aCB)
                             LabelText = Trim(Replace(LabelText, StringTable2.GetText(280605), ""))
                             ValueText = Trim(Replace(ValueText, StringTable2.GetText(280605), ""))
                             ' A return of 1 takes the numeric CaseValue and 2 takes the value
@@ -210,10 +210,10 @@ Partial Friend NotInheritable Class ImportForm
                         LabelName = ""
                         ' An existing list is reused only if it has the same count and identical
                         ' values and labels in the same order. The first match wins.
-                        For MaxLenName = 1 To AppContext.ChartFormFactory.ActiveForm().ValueLabelInfo.NumLists
+                        For MaxLenName = 1 To AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelCount
 
                             DataRead = True
-                            With AppContext.ChartFormFactory.ActiveForm().ValueLabelInfo.Lists(MaxLenName)
+                            With AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelLists(MaxLenName)
 
                                 If .NumValueLabels = VLL.NumValueLabels Then
                                     For IX = 1 To .NumValueLabels
@@ -236,9 +236,9 @@ Partial Friend NotInheritable Class ImportForm
                         ' new list count. For example, a third list gets suffix 3.
                         If Not DataRead Then
                             LabelHelpers.AddValueLabelList("")
-                            AppContext.ChartFormFactory.ActiveForm().ValueLabelInfo.Lists(AppContext.ChartFormFactory.ActiveForm().ValueLabelInfo.NumLists) = CType(VLL.Clone, ImportSettings.ValueLabelListType)
-                            LabelName = StringTable2.GetText(280608) & CStr(AppContext.ChartFormFactory.ActiveForm().ValueLabelInfo.NumLists)
-                            AppContext.ChartFormFactory.ActiveForm().ValueLabelInfo.Lists(AppContext.ChartFormFactory.ActiveForm().ValueLabelInfo.NumLists).Name = LabelName
+                            AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelLists(AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelCount) = CType(VLL.Clone, ImportSettings.ValueLabelListType)
+                            LabelName = StringTable2.GetText(280608) & CStr(AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelCount)
+                            AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelLists(AppContext.ChartFormFactory.ActiveForm().WorkbookState.LabelCount).Name = LabelName
                         End If
                     End With
 
@@ -256,7 +256,7 @@ Partial Friend NotInheritable Class ImportForm
 
             Else
 
-                ExportHelpers.ImportProgress(StringTable2.GetText(280637), False, True)
+                ExportHelpers.ShowStatus(StringTable2.GetText(280637), False, True)
 
                 EnvOpen = 0
                 iRc = StatTransferNative.OpenEnvironment()
@@ -273,7 +273,7 @@ Partial Friend NotInheritable Class ImportForm
 
                 EnvOpen = 1
                 FileOpen = 0
-                If StatTransferNative.OpenInputFile(iRc, ImportInfo.Type, StatTransferNative.StringToBytes(_filePath)) <> 0 Then
+                If StatTransferNative.OpenInputFile(iRc, ImportInfo.Type, StatTransferNative.ToCString(_filePath)) <> 0 Then
                     System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
                     MsgBox(StringTable2.GetText(280193))
                     HasError = True
@@ -292,7 +292,7 @@ Partial Friend NotInheritable Class ImportForm
                 StatTransferNative.SetWksMinStrWidth(iRc, 255)
                 NumCols = StatTransferNative.ReadDict(iRc)
 
-                ExportHelpers.ImportProgress(StringTable2.GetText(280690), False, True)
+                ExportHelpers.ShowStatus(StringTable2.GetText(280690), False, True)
 
                 Dim CaseIndex As Integer
                 If NumCols > 0 Then
@@ -359,7 +359,7 @@ Partial Friend NotInheritable Class ImportForm
 bserrxit:
 
         Catch exc As Exception
-            ExportHelpers.ImportProgress(_statusPrefix & StringTable2.GetText(280733), False, True)
+            ExportHelpers.ShowStatus(_statusPrefix & StringTable2.GetText(280733), False, True)
             HasError = True
         End Try
 

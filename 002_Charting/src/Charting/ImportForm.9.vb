@@ -88,7 +88,7 @@ Partial Friend NotInheritable Class ImportForm
 			End If
 			If preview = False Then
 				If pass = 1 Then
-					AppContext.ChartFormFactory.ActiveForm().GetDataGrid().SuspendLayout()
+					AppContext.ChartFormFactory.ActiveForm().FpSpread1.SuspendLayout()
 				End If
 				Do
 					' Get new line, if any
@@ -97,7 +97,7 @@ Partial Friend NotInheritable Class ImportForm
 					If readStatus = 0 Then
 						_rowCount = _rowCount + 1 ' Count the n observations
 						If (_rowCount Mod 100) = 0 And pass = 1 Then
-							SetStatus(_statusPrefix & StringTable2.GetText(280944) & CStr(blockNumber) & StringTable2.GetText(280973) & CStr(_rowCount))
+							ShowStatus(_statusPrefix & StringTable2.GetText(280944) & CStr(blockNumber) & StringTable2.GetText(280973) & CStr(_rowCount))
 						End If
 						If pass = 0 And _rowCount = 1 Then
 							cellText = ReadCell(handle, 10)
@@ -109,12 +109,12 @@ Partial Friend NotInheritable Class ImportForm
 									ImportInfo.ImportVar(varNum) = varNum
 								Next
 							End If
-							AppContext.ChartFormFactory.ActiveForm().InitializeColumns(ImportInfo.NumVarsToImport, 256)
+							AppContext.ChartFormFactory.ActiveForm().EnsureColumnCount(ImportInfo.NumVarsToImport, 256)
 						ElseIf pass = 0 AndAlso _rowCount > _blockCount * 256 Then
 							Exit Do
 						End If
 						If pass = 1 Then
-							AppContext.ChartFormFactory.ActiveForm().EnsureRowCapacity(_rowCount, 1000)
+							AppContext.ChartFormFactory.ActiveForm().EnsureRowCount(_rowCount, 1000)
 						Else
 							columnIndex = Array.IndexOf(ImportInfo.ImportVar, _rowCount)
 						End If
@@ -164,7 +164,7 @@ Partial Friend NotInheritable Class ImportForm
 						End If
 					End If
 				Loop While readStatus = 0 ' While not done
-				SetStatus(_statusPrefix & StringTable2.GetText(280944) & CStr(blockNumber) & StringTable2.GetText(280986))
+				ShowStatus(_statusPrefix & StringTable2.GetText(280944) & CStr(blockNumber) & StringTable2.GetText(280986))
 			Else
 				Do
 					readStatus = StatTransferNative.ReadRecord(handle)
@@ -248,7 +248,7 @@ Partial Friend NotInheritable Class ImportForm
 		ReDim Preserve buffer(length - 1)
 		If length > 0 Then
 			text = StatTransferNative.FromCString(buffer)
-			text = MathHelper.CleanText(text)
+			text = LineParser.CleanText(text)
 			If dateMode = 1 Then
 				If IsNumeric(text) Then
 				Else
@@ -310,11 +310,11 @@ Partial Friend NotInheritable Class ImportForm
 	End Sub
 
 
-	Private Sub OnEncodingChanged(ByVal sender As Object, ByVal e As EventArgs)
+	Private Sub OnEncodingChanged(ByVal sender As Object, ByVal e As EventArgs) Handles EncodingComboBox.SelectedIndexChanged
 
 		If ImportInfo.NeedsEncoding = True Then
 			Dim selected As String
-			selected = CType(GetEncodingCombo(), ComboBox).SelectedItem.ToString
+			selected = EncodingComboBox.SelectedItem.ToString
 			ImportInfo.UseCustomEncoding = InStr(selected, StringTable2.GetText(63750)) = 0
 			ImportInfo.CustomEncoding = ""
 			If ImportInfo.UseCustomEncoding = True Then

@@ -6,7 +6,7 @@ Partial Module ImportSettings
         Public Name As String
         Public Label As String
         Public NValue As String
-        Public DataType As Integer
+        Public DataType As ValueModule.ColumnType
     End Structure
 
 End Module

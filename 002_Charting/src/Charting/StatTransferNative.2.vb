@@ -108,37 +108,37 @@ Partial Module StatTransferNative
     End Function
 
     ''' <summary>
-    ''' row and column are 1-based. Example: DataStart 100, RecordLength 80, CellWidth 8, row 3,
+    ''' row and column are 1-based. Example: DataOffset 100, RowSize 80, CellSize 8, row 3,
     ''' column 2 gives rowStart 100 + 2*80 + 1 = 261 and a cell offset of 261 + 8 = 269.
     ''' </summary>
     Public Sub WriteCellValue(ByRef dataFile As MatrixModels.DatabaseFile, ByRef row As Integer, ByRef column As Integer, ByRef value As Object)
         Dim rowStart, position As Integer
 
-        rowStart = dataFile.DataStart + (row - 1) * dataFile.RecordLength + 1
+        rowStart = dataFile.DataOffset + (row - 1) * dataFile.RowSize + 1
         If dataFile.IsOpen = 0 Then OpenDataFile(dataFile)
 
         ' Only the target row is blanked. Rows between the old count and row are not written here.
-        If row > dataFile.RecordCount Then WriteEmptyRecords(dataFile, row)
-        position = rowStart + (column - 1) * dataFile.CellWidth
+        If row > dataFile.RowCount Then WriteEmptyRecords(dataFile, row)
+        position = rowStart + (column - 1) * dataFile.CellSize
 
         ' write the data
         Select Case VarType(value)
             Case VariantType.Short, VariantType.Integer, VariantType.Single, VariantType.Double, VariantType.Date, VariantType.Long
-                FilePutObject(dataFile.FileNumber, value, rowStart + (column - 1) * dataFile.CellWidth)
+                FilePutObject(dataFile.FileNumber, value, rowStart + (column - 1) * dataFile.CellSize)
             Case VariantType.String
                 If IsNumeric(value) = True Then
-                    FilePutObject(dataFile.FileNumber, value, rowStart + (column - 1) * dataFile.CellWidth)
+                    FilePutObject(dataFile.FileNumber, value, rowStart + (column - 1) * dataFile.CellSize)
                 ElseIf value = "" Then
-                    FilePutObject(dataFile.FileNumber, ReportSettings.MissingValue, rowStart + (column - 1) * dataFile.CellWidth)
+                    FilePutObject(dataFile.FileNumber, ReportSettings.MissingValue, rowStart + (column - 1) * dataFile.CellSize)
                 Else
-                    ' Text is cut to CellWidth - 4 characters; for example, CellWidth 12 keeps 8.
-                    If Len(value) > dataFile.CellWidth - 4 Then value = Left(value, dataFile.CellWidth - 4)
-                    FilePutObject(dataFile.FileNumber, value, rowStart + (column - 1) * dataFile.CellWidth)
+                    ' Text is cut to CellSize - 4 characters; for example, CellSize 12 keeps 8.
+                    If Len(value) > dataFile.CellSize - 4 Then value = Left(value, dataFile.CellSize - 4)
+                    FilePutObject(dataFile.FileNumber, value, rowStart + (column - 1) * dataFile.CellSize)
                 End If
             ' Every other type, including Nothing, Boolean and Decimal, is stored as the missing
             ' value.
             Case Else
-                FilePutObject(dataFile.FileNumber, ReportSettings.MissingValue, rowStart + (column - 1) * dataFile.CellWidth)
+                FilePutObject(dataFile.FileNumber, ReportSettings.MissingValue, rowStart + (column - 1) * dataFile.CellSize)
         End Select
     End Sub
 
@@ -153,19 +153,19 @@ Partial Module StatTransferNative
                 ' update org info > 
                 header.Version = 2
                 ' Values are copied before the close so the header carries the counts reached
-                ' while writing, such as a RecordCount raised by WriteEmptyRecords.
+                ' while writing, such as a RowCount raised by WriteEmptyRecords.
                 header.VariableCount = dataFile.VariableCount
-                header.RecordCount = dataFile.RecordCount
-                header.Layout = dataFile.Layout
-                header.CellWidth = dataFile.CellWidth
-                header.ExtraColumnCount = dataFile.ExtraColumnCount
-                header.ExtraColumnWidth = dataFile.ExtraColumnWidth
-                header.RecordLength = dataFile.RecordLength
+                header.RowCount = dataFile.RowCount
+                header.Format = dataFile.Format
+                header.CellSize = dataFile.CellSize
+                header.Options = dataFile.Options
+                header.Settings = dataFile.Settings
+                header.HeaderRecordSize = dataFile.HeaderRecordSize
                 FileClose(dataFile.FileNumber)
 
                 dataFile.IsOpen = 0 'this is to say that write is necessary
                 ' After reopening, the header is written at offset 1 while cells start after
-                ' DataStart. It must fit in DataStart bytes or it overwrites the first record.
+                ' DataOffset. It must fit in DataOffset bytes or it overwrites the first record.
                 OpenDataFile(dataFile)
 
                 'update the org info
@@ -188,12 +188,12 @@ Partial Module StatTransferNative
                 ' update org info > 
                 header.Version = 2
                 header.VariableCount = dataFile.VariableCount
-                header.RecordCount = dataFile.RecordCount
-                header.Layout = dataFile.Layout
-                header.CellWidth = dataFile.CellWidth
-                header.ExtraColumnCount = dataFile.ExtraColumnCount
-                header.ExtraColumnWidth = dataFile.ExtraColumnWidth
-                header.RecordLength = dataFile.RecordLength
+                header.RowCount = dataFile.RowCount
+                header.Format = dataFile.Format
+                header.CellSize = dataFile.CellSize
+                header.Options = dataFile.Options
+                header.Settings = dataFile.Settings
+                header.HeaderRecordSize = dataFile.HeaderRecordSize
                 FileClose(dataFile.FileNumber)
 
                 dataFile.IsOpen = 0 'this is to say that write is necessary
@@ -219,23 +219,23 @@ Partial Module StatTransferNative
         Dim position, varIndex, columnIndex As Integer  'the row location of the variables
 
         'we just add blank variables
-        position = dataFile.DataStart + (row - 1) * dataFile.RecordLength + 1
+        position = dataFile.DataOffset + (row - 1) * dataFile.RowSize + 1
         For varIndex = 1 To dataFile.VariableCount
-            FilePutObject(dataFile.FileNumber, ReportSettings.MissingValue, position + (varIndex - 1) * dataFile.CellWidth)
+            FilePutObject(dataFile.FileNumber, ReportSettings.MissingValue, position + (varIndex - 1) * dataFile.CellSize)
         Next varIndex
 
         ' The gap is added to the record start, not to the end of the variable cells, so GapSize
-        ' has to cover them. Extra columns are ExtraColumnWidth + 4 apart; width 10 puts them 14
+        ' has to cover them. Extra columns are Settings + 4 apart; width 10 puts them 14
         ' apart.
         position = position + dataFile.GapSize 'jumps in case there is a gap between vars and obs
-        For columnIndex = 1 To dataFile.ExtraColumnCount
-            FilePutObject(dataFile.FileNumber, ReportSettings.MissingValue, position + (columnIndex - 1) * (dataFile.ExtraColumnWidth + 4))
+        For columnIndex = 1 To dataFile.Options
+            FilePutObject(dataFile.FileNumber, ReportSettings.MissingValue, position + (columnIndex - 1) * (dataFile.Settings + 4))
         Next columnIndex
 
-        ' RecordCount only grows here, so writing an earlier row never lowers it.
-        If dataFile.ReadOnlyMode = 0 Then
+        ' RowCount only grows here, so writing an earlier row never lowers it.
+        If dataFile.OpenMode = 0 Then
             'only do that if not due to read-only open mode or just a rewind read
-            If row > dataFile.RecordCount Then dataFile.RecordCount = row
+            If row > dataFile.RowCount Then dataFile.RowCount = row
         End If
 
     End Sub
