@@ -1,0 +1,30 @@
+Namespace Charting
+''' <summary>The records of a microarray map file and of a list of spot ids mapped onto it.</summary>
+Module MicroarrayFiles
+
+    ''' <summary>One spot of a map file: its id.</summary>
+    Public Structure SpotRecord
+        Public Id As String
+    End Structure
+
+    ''' <summary>A map file: its name and its spots (1-based).</summary>
+    Public Structure MAFileType
+        Public FileIn As String
+        Public NumSpots As Integer
+        Public Spot() As SpotRecord
+    End Structure
+
+    ''' <summary>
+    ''' A named list of spot ids (spotIdTable, 1-based, NumSpots of them) and the map spots it
+    ''' was resolved to (idx2, 1-based, numMapped of them).
+    ''' </summary>
+    Public Structure SpotSet
+        Public Name As String
+        Public NumSpots As Integer
+        Public spotIdTable() As String
+        Public numMapped As Integer
+        Public idx2() As Integer
+    End Structure
+
+End Module
+End Namespace
