@@ -198,7 +198,7 @@ Friend NotInheritable Class CaseImporter
             ' The variable definitions have already been written to the sheet. After this point
             ' only VarCount, FileName and the keep flags of spectr1_2 are read.
             ReDim spectr1_2.Variables(0)
-            FormulaHelpers.RefreshFormulas()
+            FormulaHelpers.RecalculateGrid(True)
             AppContext.ChartFormFactory.ActiveForm().Context.IsModified = False
             AppContext.ChartFormFactory.ActiveForm().Context.IsComplete = False
             AppContext.ChartFormFactory.ActiveForm().Context.Filter2.ConditionCombineType = spectr1.CombineType
@@ -352,7 +352,7 @@ Friend NotInheritable Class CaseImporter
             AppContext.ChartFormFactory.ActiveForm().ResizeRowsColsAuto(1, False)
             ReportSettings.ReportLayout.Name(0) = spectr1_2.FileName
             ReportSettings.SheetState.Saved = False
-            intResult = AppContext.ChartFormFactory.ActiveForm().RefreshSection(ImportSettings.DataSection.Standard)
+            intResult = AppContext.ChartFormFactory.ActiveForm().SaveFileAs(ImportSettings.DataSection.Standard)
             AppContext.ChartFormFactory.ActiveForm().PendingSync = False
 
             For row1 = 1 To spectr1.MaxRows

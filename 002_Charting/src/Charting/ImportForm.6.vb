@@ -428,6 +428,7 @@ Partial Friend NotInheritable Class ImportForm
 			End If
 
 		Catch loadError
+			ReportMissingLibrary(loadError)
 			HasError = True
 			GoTo Exit_Sub
 		End Try

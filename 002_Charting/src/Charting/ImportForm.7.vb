@@ -110,7 +110,8 @@ Partial Friend NotInheritable Class ImportForm
                 Next
             End If
         Catch ex As Exception
-            ' Exceptions only set the flag; execution then falls through to the cleanup below.
+            ' Exceptions set the flag (a missing transfer library is reported); execution then falls through to the cleanup below.
+            ReportMissingLibrary(ex)
             HasError = True
         End Try
 ExitSub:

@@ -359,6 +359,7 @@ Partial Friend NotInheritable Class ImportForm
 bserrxit:
 
         Catch exc As Exception
+            ReportMissingLibrary(exc)
             ExportHelpers.ShowStatus(_statusPrefix & StringTable2.GetText(280733), False, True)
             HasError = True
         End Try

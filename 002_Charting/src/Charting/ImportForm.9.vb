@@ -215,6 +215,7 @@ Partial Friend NotInheritable Class ImportForm
 				End If
 
 		Catch ex As Exception
+			ReportMissingLibrary(ex)
 			HasError = True
 		End Try
 
