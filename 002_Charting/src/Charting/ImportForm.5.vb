@@ -36,7 +36,7 @@ Partial Friend NotInheritable Class ImportForm
                     ' The sheet is reset and recalculated only when the first table left rows in
                     ' the active sheet.
                     If (AppContext.ChartFormFactory.ActiveForm().TransformTable.UsedRows > 0) Then
-                        ExportHelpers.ResetWorksheet(True)
+                        ExportHelpers.SaveVariableInfo(True)
                         FormulaHelpers.RecalculateGrid(True)
                     End If
                     BuildNumberedNames(ImportInfo.Name(0), _blockCount, _lines)
@@ -135,8 +135,8 @@ Partial Friend NotInheritable Class ImportForm
                     Next i
                     StatTransferNative.CloseDataFile(Sheet, 2)
 
-                    ExportHelpers.ResetWorksheet(True)
-                    ' The definitions are written again because ResetWorksheet ran after the first
+                    ExportHelpers.SaveVariableInfo(True)
+                    ' The definitions are written again, now that SaveVariableInfo has read the names of the first
                     ' pass.
                     For i = 1 To Sheet.VariableCount
                         If ImportInfo.ImportVar.Contains(i) Then
