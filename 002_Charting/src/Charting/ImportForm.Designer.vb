@@ -49,8 +49,8 @@ Namespace Charting
             Me.btnViewData = New RENLEVO1.ButtonNC()
             Me.SheetCountBox = New RENLEVO1.LabelNC()
             Me.pnlTextOptions = New RENLEVO1.PanelHeadingUnderlineTop()
-            Me.ComboBoxNumberOfComparisonTests2 = New RENLEVO1.ComboBoxNC()
-            Me.ComboBoxNumberOfComparisonTests1 = New RENLEVO1.ComboBoxNC()
+            Me.LinesPerObsBox = New RENLEVO1.ComboBoxNC()
+            Me.VarNamesRowBox = New RENLEVO1.ComboBoxNC()
             Me.Label9 = New RENLEVO1.LabelNC()
             Me.Label13 = New RENLEVO1.LabelNC()
             Me.pnlFieldWidths = New RENLEVO1.PanelNC()
@@ -590,8 +590,8 @@ Namespace Charting
             'pnlTextOptions
             '
             Me.pnlTextOptions.BackColor = System.Drawing.Color.Transparent
-            Me.pnlTextOptions.Controls.Add(Me.ComboBoxNumberOfComparisonTests2)
-            Me.pnlTextOptions.Controls.Add(Me.ComboBoxNumberOfComparisonTests1)
+            Me.pnlTextOptions.Controls.Add(Me.LinesPerObsBox)
+            Me.pnlTextOptions.Controls.Add(Me.VarNamesRowBox)
             Me.pnlTextOptions.Controls.Add(Me.Label9)
             Me.pnlTextOptions.Controls.Add(Me.Label13)
             Me.pnlTextOptions.Dock = System.Windows.Forms.DockStyle.Top
@@ -601,27 +601,27 @@ Namespace Charting
             Me.pnlTextOptions.Size = New System.Drawing.Size(651, 108)
             Me.pnlTextOptions.TabIndex = 4
             '
-            'ComboBoxNumberOfComparisonTests2
+            'LinesPerObsBox
             '
-            Me.ComboBoxNumberOfComparisonTests2.FormattingEnabled = True
-            Me.ComboBoxNumberOfComparisonTests2.Items.AddRange(New Object() {StringTable2.GetText(28068), StringTable2.GetText(20294), StringTable2.GetText(20300), StringTable2.GetText(28071), StringTable2.GetText(20303), StringTable2.GetText(28074), StringTable2.GetText(28077), StringTable2.GetText(20306), StringTable2.GetText(91437), StringTable2.GetText(20309), StringTable2.GetText(91445), StringTable2.GetText(5600)})
-            Me.ComboBoxNumberOfComparisonTests2.Location = New System.Drawing.Point(241, 29)
-            Me.ComboBoxNumberOfComparisonTests2.Margin = New System.Windows.Forms.Padding(5)
-            Me.ComboBoxNumberOfComparisonTests2.Name = StringTable2.GetText(274509)
-            Me.ComboBoxNumberOfComparisonTests2.Size = New System.Drawing.Size(128, 24)
-            Me.ComboBoxNumberOfComparisonTests2.TabIndex = 3
-            Me.ComboBoxNumberOfComparisonTests2.Text = StringTable2.GetText(28068)
+            Me.LinesPerObsBox.FormattingEnabled = True
+            Me.LinesPerObsBox.Items.AddRange(New Object() {StringTable2.GetText(28068), StringTable2.GetText(20294), StringTable2.GetText(20300), StringTable2.GetText(28071), StringTable2.GetText(20303), StringTable2.GetText(28074), StringTable2.GetText(28077), StringTable2.GetText(20306), StringTable2.GetText(91437), StringTable2.GetText(20309), StringTable2.GetText(91445), StringTable2.GetText(5600)})
+            Me.LinesPerObsBox.Location = New System.Drawing.Point(241, 29)
+            Me.LinesPerObsBox.Margin = New System.Windows.Forms.Padding(5)
+            Me.LinesPerObsBox.Name = StringTable2.GetText(274509)
+            Me.LinesPerObsBox.Size = New System.Drawing.Size(128, 24)
+            Me.LinesPerObsBox.TabIndex = 3
+            Me.LinesPerObsBox.Text = StringTable2.GetText(28068)
             '
-            'ComboBoxNumberOfComparisonTests1
+            'VarNamesRowBox
             '
-            Me.ComboBoxNumberOfComparisonTests1.FormattingEnabled = True
-            Me.ComboBoxNumberOfComparisonTests1.Items.AddRange(New Object() {StringTable2.GetText(152145), StringTable2.GetText(28068), StringTable2.GetText(20294), StringTable2.GetText(20300), StringTable2.GetText(28071), StringTable2.GetText(20303), StringTable2.GetText(28074), StringTable2.GetText(28077), StringTable2.GetText(20306), StringTable2.GetText(91437), StringTable2.GetText(20309), StringTable2.GetText(91445), StringTable2.GetText(5600)})
-            Me.ComboBoxNumberOfComparisonTests1.Location = New System.Drawing.Point(241, 63)
-            Me.ComboBoxNumberOfComparisonTests1.Margin = New System.Windows.Forms.Padding(5)
-            Me.ComboBoxNumberOfComparisonTests1.Name = StringTable2.GetText(274538)
-            Me.ComboBoxNumberOfComparisonTests1.Size = New System.Drawing.Size(128, 24)
-            Me.ComboBoxNumberOfComparisonTests1.TabIndex = 5
-            Me.ComboBoxNumberOfComparisonTests1.Text = StringTable2.GetText(152145)
+            Me.VarNamesRowBox.FormattingEnabled = True
+            Me.VarNamesRowBox.Items.AddRange(New Object() {StringTable2.GetText(152145), StringTable2.GetText(28068), StringTable2.GetText(20294), StringTable2.GetText(20300), StringTable2.GetText(28071), StringTable2.GetText(20303), StringTable2.GetText(28074), StringTable2.GetText(28077), StringTable2.GetText(20306), StringTable2.GetText(91437), StringTable2.GetText(20309), StringTable2.GetText(91445), StringTable2.GetText(5600)})
+            Me.VarNamesRowBox.Location = New System.Drawing.Point(241, 63)
+            Me.VarNamesRowBox.Margin = New System.Windows.Forms.Padding(5)
+            Me.VarNamesRowBox.Name = StringTable2.GetText(274538)
+            Me.VarNamesRowBox.Size = New System.Drawing.Size(128, 24)
+            Me.VarNamesRowBox.TabIndex = 5
+            Me.VarNamesRowBox.Text = StringTable2.GetText(152145)
             '
             'Label9
             '

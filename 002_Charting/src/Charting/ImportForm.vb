@@ -46,8 +46,8 @@ Partial Friend NotInheritable Class ImportForm
     Friend WithEvents btnViewData As RENLEVO1.ButtonNC
     Friend WithEvents SheetCountBox As RENLEVO1.LabelNC
     Friend WithEvents pnlTextOptions As RENLEVO1.PanelHeadingUnderlineTop
-    Friend WithEvents ComboBoxNumberOfComparisonTests2 As RENLEVO1.ComboBoxNC
-    Friend WithEvents ComboBoxNumberOfComparisonTests1 As RENLEVO1.ComboBoxNC
+    Friend WithEvents LinesPerObsBox As RENLEVO1.ComboBoxNC
+    Friend WithEvents VarNamesRowBox As RENLEVO1.ComboBoxNC
     Friend WithEvents Label9 As RENLEVO1.LabelNC
     Friend WithEvents Label13 As RENLEVO1.LabelNC
     Friend WithEvents pnlFieldWidths As RENLEVO1.PanelNC
