@@ -115,9 +115,9 @@ Namespace Charting
                 ' Sorting and spread need more than two values; tail bins need at least eight.
                 If _dropIndex > 2 Then
                     RankUtilities.SortValues2(_dropIndex, _cumulative)
-                    StatsHelper.ComputeSpread(_dropIndex, _cumulative, _dampingFactor, _height, _decimalPlaces)
+                    ShapiroWilkHelper.ComputeSpread(_dropIndex, _cumulative, _dampingFactor, _height, _decimalPlaces)
                 End If
-                If _dropIndex >= 8 Then StatsHelper.ComputeTailBins(_dropIndex, _cumulative, 2, MinX, MaxX, _decimalPlaces)
+                If _dropIndex >= 8 Then ShapiroWilkHelper.ComputeTailBins(_dropIndex, _cumulative, 2, MinX, MaxX, _decimalPlaces)
                 AppHelpers.Tick()
                 If _chartParams.capcount(_segmentNumber) > 0 Then
                     ' Raw out-of-spec counts are kept here before the lines below turn them into
