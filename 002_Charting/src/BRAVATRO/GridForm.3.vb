@@ -70,7 +70,7 @@ Partial Public NotInheritable Class GridForm
 
         ' Gives indices 0 to 16.
         ReDim MnuWindow(16)
-        Charting.Constants.InitializeWindowMenu(Me)
+        Charting.Constants.InitializeWindowMenu(Menu_Window, MnuWindow)
 
         Menu_Window_Spreadsheet.Visible = False
         Menu_Window_Cascade.Visible = False

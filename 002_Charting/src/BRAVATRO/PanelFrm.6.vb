@@ -120,7 +120,7 @@ Partial Public NotInheritable Class PanelFrm
 
         ' Gives 17 slots (0 to 16). This must happen before InitializeWindowMenu.
         ReDim MnuWindow(16)
-        Constants.InitializeWindowMenu(Me)
+        Constants.InitializeWindowMenu(Menu_Window, MnuWindow)
 
         ' The help and video entries are labelled with this procedure's description.
         PId = ReportSettings.Entries(ProcIdNum).Description

@@ -14,12 +14,12 @@ Partial Module Constants
     ''' Fills the window's MnuWindow slots (the caller sizes them) with the items of its Window
     ''' menu in order, separators left out; slots past the last item stay empty.
     ''' </summary>
-    Public Sub InitializeWindowMenu(ByVal window As Object)
+    Public Sub InitializeWindowMenu(ByVal windowMenu As ToolStripMenuItem, ByVal slots() As ToolStripMenuItem)
         Dim slot As Integer = 0
-        For Each item As ToolStripItem In window.Menu_Window.DropDownItems
+        For Each item As ToolStripItem In windowMenu.DropDownItems
             If TypeOf item Is ToolStripMenuItem Then
-                If slot > UBound(window.MnuWindow) Then Exit For
-                window.MnuWindow(slot) = item
+                If slot > UBound(slots) Then Exit For
+                slots(slot) = item
                 slot += 1
             End If
         Next
