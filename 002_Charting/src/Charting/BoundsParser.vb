@@ -258,5 +258,57 @@ Namespace Charting
                 Next
             End If
         End Sub
+        ''' <summary>
+        ''' Appends variable varNo to the list of variables read per row (values, 1-based): count grows
+        ''' by one and the new entry is values(count), read as the sheet holds it (text or number)
+        ''' with kind as its data kind. The list grows 50 past count when count passes capacity;
+        ''' maxVarNo keeps the largest variable number, the size of the row array the values are read into.
+        ''' </summary>
+        Public Sub AddValue(ByRef count As Integer, ByVal varNo As Integer, ByRef capacity As Integer, ByRef maxVarNo As Integer, ByVal kind As Integer, ByRef values() As ValueModule.ValueType)
+            count = count + 1
+            If count > capacity Then
+                capacity = count + 50
+                ReDim Preserve values(capacity)
+            End If
+            values(count).VarNo = varNo
+            values(count).DataType = CType(kind, ValueModule.DataKind)
+            values(count).InternalType = BRAVATRO.Enums._InternalType.TextOrNumeric
+            If varNo > maxVarNo Then maxVarNo = varNo
+        End Sub
+
+        ''' <summary>
+        ''' 1 when the row may be used as a comparable, else 0. With a start or finish limit set, the
+        ''' row's date (dateValue) must be known and lie within them (both inclusive). Each of the
+        ''' count moment variables must lie in one of its bounds (ParseBoundsSplitFirst): a number
+        ''' between the numeric ends, or the upper-cased text between the text ends.
+        ''' </summary>
+        Public Function CheckDateRange(ByRef count As Integer, ByRef variables() As RegressionTypes.ReportRow, ByRef rowValues() As Object, ByRef hasStart As Integer, ByRef hasFinish As Integer, ByRef startDate As Double, ByRef finishDate As Double, ByRef dateValue As Double) As Integer
+            Dim i, j As Integer
+            Dim found As Boolean
+            Dim value As Object
+            Dim text As String
+            If hasStart <> 0 Or hasFinish <> 0 Then
+                If dateValue = -1.7E+308 Then Return 0
+                If hasStart <> 0 AndAlso dateValue < startDate Then Return 0
+                If hasFinish <> 0 AndAlso dateValue > finishDate Then Return 0
+            End If
+            For i = 1 To count
+                value = rowValues(variables(i).VarNumber)
+                found = False
+                For j = 1 To variables(i).validRowsCount
+                    If variables(i).BoundValues(1, j) <> -1.7E+308 Then
+                        If IsNumeric(value) AndAlso CDbl(value) <> -1.7E+308 Then
+                            found = CDbl(value) >= variables(i).BoundValues(1, j) And CDbl(value) <= variables(i).BoundValues(2, j)
+                        End If
+                    Else
+                        text = UCase(Trim(CStr(value)))
+                        found = text >= variables(i).BoundLabels(1, j) And text <= variables(i).BoundLabels(2, j)
+                    End If
+                    If found Then Exit For
+                Next j
+                If Not found Then Return 0
+            Next i
+            Return 1
+        End Function
     End Module
 End Namespace

@@ -9,8 +9,6 @@ Partial Module RegressionTypes
     <Serializable()> _
     Public Structure ReportRow
         Public VarNumber As Integer
-        Public Column As Integer
-        Public ColumnIndex As Integer
         Public Count As Integer
         Public EntryType As Integer
         Public Name As String
@@ -41,6 +39,19 @@ Partial Module RegressionTypes
         Public FirstValues As Double
         Public SecondValues As Double
         Public TableMetrics As Double
+
+        ''' <summary>The report reads the variable's column under these names: it is VarNumber.</summary>
+        Public ReadOnly Property Column As Integer
+            Get
+                Return VarNumber
+            End Get
+        End Property
+
+        Public ReadOnly Property ColumnIndex As Integer
+            Get
+                Return VarNumber
+            End Get
+        End Property
     End Structure
 
 End Module

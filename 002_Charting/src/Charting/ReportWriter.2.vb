@@ -107,7 +107,7 @@ Partial Friend NotInheritable Class ReportWriter
         If _sectionOrder = 1 Then
             PriceFormat = StringTable2.GetText(172031) + PriceFormat
         End If
-        _peakStep = ExportHelpers.GetRowLimit()
+        _peakStep = ExportHelpers.GetLastDataRow()
         _varSlot = 1
         _sectionStep = 0
         ' Every AddValue call below shares this capacity of 50 and the _valueList array.

@@ -55,7 +55,7 @@ Partial Friend NotInheritable Class ReportWriter
         CellCaptions(2) = EmptyValue
         CellValues(3) = EmptyValue
         CellCaptions(3) = EmptyValue
-        CellValues(4) = FormatLabel(Groups(ActiveLabelIndex).Label(0), StyleIdA, AdjustmentA, AdjustmentB)
+        CellValues(4) = TruncateLabel(Groups(ActiveLabelIndex).Label(0), StyleIdA, AdjustmentA, AdjustmentB)
         CellCaptions(4) = StringTable2.GetText(812739)
 
         ' Each comparison takes two slots. Comparisons 1 to 3 put a spacer in slots 5, 7 and 9 and
@@ -64,7 +64,7 @@ Partial Friend NotInheritable Class ReportWriter
             If ColumnMap(ItemIndex2) <= 0 Then Exit For
 
             CellValues(ItemIndex2 + ItemIndex2 + 3) = EmptyValue
-            CellValues(ItemIndex2 + ItemIndex2 + 4) = FormatLabel(Comparables(GroupOrder(ColumnMap(ItemIndex2))).Label(0), Sequence, AdjustmentA, AdjustmentB)
+            CellValues(ItemIndex2 + ItemIndex2 + 4) = TruncateLabel(Comparables(GroupOrder(ColumnMap(ItemIndex2))).Label(0), Sequence, AdjustmentA, AdjustmentB)
             CellCaptions(ItemIndex2 + ItemIndex2 + 3) = EmptyValue
             CellCaptions(ItemIndex2 + ItemIndex2 + 4) = StringTable2.GetText(1182745) & ColumnMap(ItemIndex2)
         Next

@@ -37,5 +37,16 @@ Module RotationEncoder
         End If
         '------------------------------------------------------------------------------------------------------------------------------------
     End Sub
+    ''' <summary>
+    ''' The mean residual of cell (i, j, k) of a 2 x 2 x 2 split: its sum over its case count. A cell
+    ''' with no cases sets emptyFlag to 1 and leaves mean unchanged.
+    ''' </summary>
+    Public Sub ClsTransPostHocCount(ByVal i As Integer, ByVal j As Integer, ByVal k As Integer, ByRef sums(,,) As Double, ByRef counts(,,) As Integer, ByRef emptyFlag As Integer, ByRef mean As Double)
+        If counts(i, j, k) = 0 Then
+            emptyFlag = 1
+        Else
+            mean = sums(i, j, k) / counts(i, j, k)
+        End If
+    End Sub
 End Module
 End Namespace
