@@ -299,23 +299,34 @@ Namespace Charting
         Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
             PlotCells = Records
             Panel = Frm
+            ' Each step reads what the steps before it leave (the signs, the blocks, the base factor
+            ' count, the effect labels and generators, the effects, the error variance); a step that
+            ' fails leaves its message in DataSetName, which ends the run in the notes.
             LoadData()
-            CollectUniqueCodes()
-            ValidateParameters()
-            BuildRankedPlot()
-            BuildRankedPlotAlternate()
-            ComputeStatistics()
             CheckSignPatterns()
-            BuildLongestSequence()
-            ComputeCodes()
+            If DataSetName = "" Then BuildLongestSequence()
+            If DataSetName = "" Then ValidateParameters()
+            If DataSetName = "" Then ComputeCodes()
+            If DataSetName <> "" Then
+                RichTextHelper.AppendNote(Panel.RichTextBox_Notes, DataSetName)
+                Exit Sub
+            End If
+            CollectUniqueCodes()
             BuildWrappedSection()
+            ComputeStatistics()
+            ComputeSection()
+            If DataSetName <> "" Then
+                RichTextHelper.AppendNote(Panel.RichTextBox_Notes, DataSetName)
+                Exit Sub
+            End If
             BuildStatisticsReport()
             WriteReport()
-            ComputeSection()
             BuildReport2()
             BuildReport()
             WriteThreeWayTables()
             WriteSummaryReport()
+            BuildRankedPlot()
+            BuildRankedPlotAlternate()
         End Sub
     End Class
 

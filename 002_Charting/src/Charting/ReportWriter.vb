@@ -251,17 +251,25 @@ Partial Friend NotInheritable Class ReportWriter
         ApplicationContexts = Records
         _panel = Frm
         ReadSettings()
-        InitializeLevels()
+        ' A failed check ends the run with its message in the notes.
+        If Len(_comment) > 0 Then
+            RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _comment)
+            Exit Sub
+        End If
         ComputeStatistics()
-        ComputeAdjustments()
         BuildSummarySection()
-        BuildDetailSection()
-        WriteReport()
-        GenerateReport()
-        BuildBoxPlotData()
-        WriteSectionHeader()
-        BuildSalePriceChart()
-        WriteSalePriceHeader()
+        ' Each group (subject) gets its comparables' adjustments and its own sections.
+        For ActiveLabelIndex = 1 To LabelCount
+            ComputeAdjustments()
+            BuildDetailSection()
+            WriteReport()
+            GenerateReport()
+            InitializeLevels()
+            BuildBoxPlotData()
+            WriteSectionHeader()
+            BuildSalePriceChart()
+            WriteSalePriceHeader()
+        Next ActiveLabelIndex
     End Sub
 End Class
 End Namespace
