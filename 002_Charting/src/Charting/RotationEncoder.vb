@@ -15,20 +15,19 @@ Module RotationEncoder
         Next I
         RankUtilities.SortIndices(0, num, Mat, hold)
         n = 0
-        For I = 1 To num
-            If I < num Then
-                ' Keeps a character only when the next sorted one differs, so each run of equal
-                ' characters gives one copy, e.g. "baca" becomes "abc".
-                If Mat(hold(I)) <> Mat(hold(I + 1)) Then
-                    n = n + 1
-                    Mid$(MySet, n, 1) = Chr(Mat(hold(I)))
-                End If
+        I = 1
+        Do While I <= num
+            ' A pair of equal characters cancels (a factor times itself is the identity), so the
+            ' product of two effect words keeps the letters they do not share: "ABCD" and "AE"
+            ' give "BCDE".
+            If I < num AndAlso Mat(hold(I)) = Mat(hold(I + 1)) Then
+                I = I + 2
             Else
-                ' The last sorted character has no successor and always ends a run.
-                n = n + 1                                      'I = num
+                n = n + 1
                 Mid$(MySet, n, 1) = Chr(Mat(hold(I)))
+                I = I + 1
             End If
-        Next I
+        Loop
         ' An empty set skips the loops and leaves n at 0.
         If n > 0 Then
             MySet = Left(MySet, n)
