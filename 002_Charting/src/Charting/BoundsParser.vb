@@ -260,8 +260,9 @@ Namespace Charting
         End Sub
         ''' <summary>
         ''' Appends variable varNo to the list of variables read per row (values, 1-based): count grows
-        ''' by one and the new entry is values(count), read as the sheet holds it (text or number)
-        ''' with kind as its data kind. The list grows 50 past count when count passes capacity;
+        ''' by one and the new entry is values(count), read as kind says (an _InternalType: 2 reads
+        ''' numbers and dates as numbers, anything else as missing, -1.7E+308). The list grows 50
+        ''' past count when count passes capacity;
         ''' maxVarNo keeps the largest variable number, the size of the row array the values are read into.
         ''' </summary>
         Public Sub AddValue(ByRef count As Integer, ByVal varNo As Integer, ByRef capacity As Integer, ByRef maxVarNo As Integer, ByVal kind As Integer, ByRef values() As ValueModule.ValueType)
@@ -271,8 +272,7 @@ Namespace Charting
                 ReDim Preserve values(capacity)
             End If
             values(count).VarNo = varNo
-            values(count).DataType = CType(kind, ValueModule.DataKind)
-            values(count).InternalType = BRAVATRO.Enums._InternalType.TextOrNumeric
+            values(count).InternalType = CType(kind, BRAVATRO.Enums._InternalType)
             If varNo > maxVarNo Then maxVarNo = varNo
         End Sub
 
