@@ -251,12 +251,13 @@ Partial Friend NotInheritable Class ReportWriter
         ApplicationContexts = Records
         _panel = Frm
         ReadSettings()
-        ' A failed check ends the run with its message in the notes.
+        ' A failed check (of the settings, or of the rows read: no group, too few comparables) ends
+        ' the run with its message in the notes.
+        If Len(_comment) = 0 Then ComputeStatistics()
         If Len(_comment) > 0 Then
             RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _comment)
             Exit Sub
         End If
-        ComputeStatistics()
         BuildSummarySection()
         ' Each group (subject) gets its comparables' adjustments and its own sections.
         For ActiveLabelIndex = 1 To LabelCount
