@@ -250,6 +250,9 @@ Partial Friend NotInheritable Class ReportWriter
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         ApplicationContexts = Records
         _panel = Frm
+        ' Rulers 1 to 15 of the report's tables; no fragment sets their tab stops, so the tables
+        ' keep the document's default tabs.
+        ReDim Rulers(15)
         ReadSettings()
         ' A failed check (of the settings, or of the rows read: no group, too few comparables) ends
         ' the run with its message in the notes.
