@@ -15,20 +15,19 @@ Module RotationEncoder
         Next I
         RankUtilities.SortIndices(0, num, Mat, hold)
         n = 0
-        For I = 1 To num
-            If I < num Then
-                ' Keeps a character only when the next sorted one differs, so each run of equal
-                ' characters gives one copy, e.g. "baca" becomes "abc".
-                If Mat(hold(I)) <> Mat(hold(I + 1)) Then
-                    n = n + 1
-                    Mid$(MySet, n, 1) = Chr(Mat(hold(I)))
-                End If
+        I = 1
+        Do While I <= num
+            ' A pair of equal characters cancels (a factor times itself is the identity), so the
+            ' product of two effect words keeps the letters they do not share: "ABCD" and "AE"
+            ' give "BCDE".
+            If I < num AndAlso Mat(hold(I)) = Mat(hold(I + 1)) Then
+                I = I + 2
             Else
-                ' The last sorted character has no successor and always ends a run.
-                n = n + 1                                      'I = num
+                n = n + 1
                 Mid$(MySet, n, 1) = Chr(Mat(hold(I)))
+                I = I + 1
             End If
-        Next I
+        Loop
         ' An empty set skips the loops and leaves n at 0.
         If n > 0 Then
             MySet = Left(MySet, n)
@@ -36,6 +35,17 @@ Module RotationEncoder
             MySet = ""
         End If
         '------------------------------------------------------------------------------------------------------------------------------------
+    End Sub
+    ''' <summary>
+    ''' The mean residual of cell (i, j, k) of a 2 x 2 x 2 split: its sum over its case count. A cell
+    ''' with no cases sets emptyFlag to 1 and leaves mean unchanged.
+    ''' </summary>
+    Public Sub ClsTransPostHocCount(ByVal i As Integer, ByVal j As Integer, ByVal k As Integer, ByRef sums(,,) As Double, ByRef counts(,,) As Integer, ByRef emptyFlag As Integer, ByRef mean As Double)
+        If counts(i, j, k) = 0 Then
+            emptyFlag = 1
+        Else
+            mean = sums(i, j, k) / counts(i, j, k)
+        End If
     End Sub
 End Module
 End Namespace
