@@ -1,0 +1,16 @@
+Imports Charting
+
+Public Class WeibullMomentsTests
+    <Fact>
+    Public Sub MomentsOfAWeibullWithShapeTwo()
+        ' Shape 2, scale 1, threshold 0.5: mean 0.5 + Gamma(1.5) = 0.5 + sqrt(pi)/2, variance
+        ' Gamma(2) - Gamma(1.5)^2 = 1 - pi/4, mode 0.5 + sqrt(1/2), median 0.5 + sqrt(ln 2).
+        Dim w As New StatisticalRecords.WeibullParmsType
+        w.Shape.Value = 2 : w.Scale.Value = 1 : w.Threshold.Value = 0.5
+        WeibullFunctions.ComputeWeibullMoments(w)
+        Assert.Equal(0.5 + Math.Sqrt(Math.PI) / 2, w.Mean, 6)
+        Assert.Equal(1 - Math.PI / 4, w.Variance, 6)
+        Assert.Equal(0.5 + Math.Sqrt(0.5), w.Mode, 9)
+        Assert.Equal(0.5 + Math.Sqrt(Math.Log(2)), w.median, 9)
+    End Sub
+End Class
