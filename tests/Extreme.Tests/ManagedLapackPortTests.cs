@@ -21,5 +21,36 @@ namespace Extreme.Tests
             RQ.O(2, x, y, out ssmin);
             Assert.Equal(0.0, ssmin, 12);
         }
+    
+        [Fact]
+        public void RightEigenvectorsOfAQuasiTriangularMatrixSatisfyTheEigenEquation()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            // Eigenvalue 1, and the pair 2 +- 3i from the standardized 2x2 block.
+            double[,] tv = { { 1, 1, 1 }, { 0, 2, -3 }, { 0, 3, 2 } };
+            var t = new Array2D<double>(3, 3);
+            for (int i = 0; i < 3; i++)
+                for (int j = 0; j < 3; j++)
+                    t[i, j] = tv[i, j];
+            var vr = new Array2D<double>(3, 3);
+            RQ.O(MatrixOperationSide.Right, 'A', new Array1D<bool>(3), 3, t, new Array2D<double>(1, 1), vr, 3, out int m,
+                new Array1D<double>(9), out int info);
+            Assert.Equal(0, info);
+            Assert.Equal(3, m);
+            for (int i = 0; i < 3; i++)
+            {
+                double tx = 0, tre = 0, tim = 0;
+                for (int j = 0; j < 3; j++)
+                {
+                    tx += tv[i, j] * vr[j, 0];
+                    tre += tv[i, j] * vr[j, 1];
+                    tim += tv[i, j] * vr[j, 2];
+                }
+                Assert.Equal(1.0 * vr[i, 0], tx, 12);
+                Assert.Equal(2.0 * vr[i, 1] - 3.0 * vr[i, 2], tre, 12);
+                Assert.Equal(3.0 * vr[i, 1] + 2.0 * vr[i, 2], tim, 12);
+            }
+            Assert.NotEqual(0.0, vr[2, 2] * vr[2, 2] + vr[2, 1] * vr[2, 1]);
+        }
     }
 }
