@@ -52,5 +52,38 @@ namespace Extreme.Tests
             }
             Assert.NotEqual(0.0, vr[2, 2] * vr[2, 2] + vr[2, 1] * vr[2, 1]);
         }
+    
+        [Fact]
+        public void DivideAndConquerEigenvectorsOfALargeTridiagonalMatrixSatisfyTheEigenEquation()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            // Order 60 splits into subproblems that are merged through the secular equation.
+            int n = 60;
+            var d0 = new double[n];
+            var e0 = new double[n - 1];
+            for (int i = 0; i < n; i++) d0[i] = 2 + System.Math.Sin(i);
+            for (int i = 0; i < n - 1; i++) e0[i] = 1 + 0.5 * System.Math.Cos(3 * i);
+            var d = new Array1D<double>((double[])d0.Clone());
+            var e = new Array1D<double>((double[])e0.Clone());
+            var q = new Array2D<DoubleComplex>(n, n);
+            for (int i = 0; i < n; i++) q[i, i] = DoubleComplex.One;
+            RQ.O(n, n, d, e, q, new Array2D<DoubleComplex>(n, n), n, new Array1D<double>(1 + 4 * n + 2 * n * 6 + 3 * n * n),
+                new Array1D<int>(6 + 6 * n + 5 * n * 6), out int info);
+            Assert.Equal(0, info);
+            for (int k = 0; k < n; k++)
+            {
+                if (k > 0) Assert.True(d[k - 1] <= d[k]);
+                double norm2 = 0;
+                for (int i = 0; i < n; i++) norm2 += DoubleComplex.Abs(q[i, k]) * DoubleComplex.Abs(q[i, k]);
+                Assert.Equal(1.0, norm2, 10);
+                for (int i = 0; i < n; i++)
+                {
+                    DoubleComplex tq = d0[i] * q[i, k];
+                    if (i > 0) tq += e0[i - 1] * q[i - 1, k];
+                    if (i < n - 1) tq += e0[i] * q[i + 1, k];
+                    Assert.True(DoubleComplex.Abs(tq - d[k] * q[i, k]) < 1e-10);
+                }
+            }
+        }
     }
 }
