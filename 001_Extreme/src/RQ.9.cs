@@ -196,7 +196,7 @@ namespace Extreme
                     work.From(work2Index), work2Remaining, out innerInfo);
                 // Copy the back-transformed eigenvectors from the workspace over the input matrix,
                 // which the method returns as its eigenvector result.
-                RQ.O(MatrixTriangle.Both, order, order, work.AsArray2DFrom(workIndex, order), matrix);
+                ManagedLapack.ZLACPY(MatrixTriangle.Both, order, order, work.AsArray2DFrom(workIndex, order), matrix);
             }
             // If matrix was scaled, then rescale eigenvalues appropriately.
             if (scaled == 1)
@@ -311,7 +311,7 @@ namespace Extreme
                 // that the estimator sees A^{-1}·x.
                 if (upper)
                 {
-                    RQ.O(MatrixTriangle.Upper,
+                    RQ.ZLATBS(MatrixTriangle.Upper,
                         TransposeOperation.ConjugateTranspose,
                         MatrixDiagonal.NonUnitDiagonal, normType,
                         order, bandwidth, matrix, work, out scaleL,
@@ -319,7 +319,7 @@ namespace Extreme
                     // The first solve may use the caller's norm type to set up column norms in
                     // realWork. Later solves reuse them by passing OneNorm.
                     normType = MatrixNorm.OneNorm;
-                    RQ.O(MatrixTriangle.Upper,
+                    RQ.ZLATBS(MatrixTriangle.Upper,
                         TransposeOperation.None,
                         MatrixDiagonal.NonUnitDiagonal, normType,
                         order, bandwidth, matrix, work, out scaleU,
@@ -327,13 +327,13 @@ namespace Extreme
                 }
                 else
                 {
-                    RQ.O(MatrixTriangle.Lower,
+                    RQ.ZLATBS(MatrixTriangle.Lower,
                         TransposeOperation.None,
                         MatrixDiagonal.NonUnitDiagonal, normType,
                         order, bandwidth, matrix, work, out scaleL,
                         realWork, out info);
                     normType = MatrixNorm.OneNorm;
-                    RQ.O(MatrixTriangle.Lower,
+                    RQ.ZLATBS(MatrixTriangle.Lower,
                         TransposeOperation.ConjugateTranspose,
                         MatrixDiagonal.NonUnitDiagonal, normType,
                         order, bandwidth, matrix, work, out scaleU,

@@ -85,5 +85,62 @@ namespace Extreme.Tests
                 }
             }
         }
+    
+        [Fact]
+        public void HermitianEigenvectorsByDivideAndConquerSatisfyTheEigenEquation()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            int n = 40;
+            var h = new DoubleComplex[n, n];
+            for (int i = 0; i < n; i++)
+                for (int j = i; j < n; j++)
+                {
+                    h[i, j] = i == j ? new DoubleComplex(System.Math.Cos(i), 0) : new DoubleComplex(System.Math.Sin(i + 2 * j), System.Math.Cos(3 * i - j)) / (1 + j - i);
+                    h[j, i] = DoubleComplex.Conjugate(h[i, j]);
+                }
+            var a = new Array2D<DoubleComplex>(n, n);
+            for (int i = 0; i < n; i++)
+                for (int j = 0; j < n; j++)
+                    a[i, j] = h[i, j];
+            var w = new Array1D<double>(n);
+            var work = new Array1D<DoubleComplex>(1);
+            var rwork = new Array1D<double>(1);
+            var iwork = new Array1D<int>(1);
+            RQ.O('V', MatrixTriangle.Upper, n, a, w, work, -1, rwork, -1, iwork, -1, out int info);
+            int lwork = (int)work[0].Re, lrwork = (int)rwork[0], liwork = iwork[0];
+            RQ.O('V', MatrixTriangle.Upper, n, a, w, new Array1D<DoubleComplex>(lwork), lwork, new Array1D<double>(lrwork), lrwork,
+                new Array1D<int>(liwork), liwork, out info);
+            Assert.Equal(0, info);
+            for (int k = 0; k < n; k++)
+                for (int i = 0; i < n; i++)
+                {
+                    DoubleComplex hv = DoubleComplex.Zero;
+                    for (int j = 0; j < n; j++) hv += h[i, j] * a[j, k];
+                    Assert.True(DoubleComplex.Abs(hv - w[k] * a[i, k]) < 1e-10);
+                }
+            double norm2 = 0;
+            for (int i = 0; i < n; i++) norm2 += DoubleComplex.Abs(a[i, 0]) * DoubleComplex.Abs(a[i, 0]);
+            Assert.Equal(1.0, norm2, 10);
+        }
+
+        [Fact]
+        public void ComplexCholeskyFactorReproducesTheHermitianMatrix()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            var h = new DoubleComplex[,] { { 4, new DoubleComplex(1, 1), 0 }, { new DoubleComplex(1, -1), 5, new DoubleComplex(0, 2) }, { 0, new DoubleComplex(0, -2), 6 } };
+            var a = new Array2D<DoubleComplex>(3, 3);
+            for (int i = 0; i < 3; i++)
+                for (int j = 0; j < 3; j++)
+                    a[i, j] = h[i, j];
+            RQ.AB(MatrixTriangle.Lower, 3, a, out int info);
+            Assert.Equal(0, info);
+            for (int i = 0; i < 3; i++)
+                for (int j = 0; j <= i; j++)
+                {
+                    DoubleComplex s = DoubleComplex.Zero;
+                    for (int k = 0; k <= j; k++) s += a[i, k] * DoubleComplex.Conjugate(a[j, k]);
+                    Assert.True(DoubleComplex.Abs(s - h[i, j]) < 1e-12);
+                }
+        }
     }
 }
