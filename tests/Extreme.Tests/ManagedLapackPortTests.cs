@@ -142,5 +142,39 @@ namespace Extreme.Tests
                     Assert.True(DoubleComplex.Abs(s - h[i, j]) < 1e-12);
                 }
         }
+    
+        [Fact]
+        public void SymmetricEigenvectorsByDivideAndConquerSatisfyTheEigenEquation()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            int n = 40;
+            var s = new double[n, n];
+            for (int i = 0; i < n; i++)
+                for (int j = i; j < n; j++)
+                    s[i, j] = s[j, i] = i == j ? System.Math.Cos(i) : System.Math.Sin(i + 2 * j) / (1 + j - i);
+            foreach (var uplo in new[] { MatrixTriangle.Upper, MatrixTriangle.Lower })
+            {
+                var a = new Array2D<double>(n, n);
+                for (int i = 0; i < n; i++)
+                    for (int j = 0; j < n; j++)
+                        a[i, j] = s[i, j];
+                int lwork = 1 + 6 * n + 2 * n * n, liwork = 3 + 5 * n;
+                var w = new Array1D<double>(n);
+                RQ.O('V', uplo, n, a, w, new Array1D<double>(lwork), lwork, new Array1D<int>(liwork), liwork, out int info);
+                Assert.Equal(0, info);
+                for (int k = 0; k < n; k++)
+                {
+                    double norm2 = 0;
+                    for (int i = 0; i < n; i++)
+                    {
+                        double sv = 0;
+                        for (int j = 0; j < n; j++) sv += s[i, j] * a[j, k];
+                        Assert.Equal(w[k] * a[i, k], sv, 10);
+                        norm2 += a[i, k] * a[i, k];
+                    }
+                    Assert.Equal(1.0, norm2, 10);
+                }
+            }
+        }
     }
 }
