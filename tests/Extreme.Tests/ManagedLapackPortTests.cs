@@ -176,5 +176,58 @@ namespace Extreme.Tests
                 }
             }
         }
+    
+        [Fact]
+        public void LuFactorizationSolvesASmallSystem()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            // A * (1, -2, 3) = (8, -11, -3); the first pivot is the 3 in the last row.
+            double[,] av = { { 2, 1, 2 }, { 1, -3, -1 }, { 3, 4, 0 } };
+            var a = new Array2D<double>(3, 3);
+            for (int i = 0; i < 3; i++)
+                for (int j = 0; j < 3; j++)
+                    a[i, j] = av[i, j];
+            var ipiv = new Array1D<int>(3);
+            RQ.V(3, 3, a, ipiv, out int info);
+            Assert.Equal(0, info);
+            Assert.Equal(3, ipiv[0]);
+            var b = new Array2D<double>(3, 1);
+            b[0, 0] = 6; b[1, 0] = 4; b[2, 0] = -5;
+            RQ.Z(TransposeOperation.None, 3, 1, a, ipiv, b, out info);
+            Assert.Equal(0, info);
+            Assert.Equal(1.0, b[0, 0], 12);
+            Assert.Equal(-2.0, b[1, 0], 12);
+            Assert.Equal(3.0, b[2, 0], 12);
+        }
+
+        [Fact]
+        public void BidiagonalSingularValueDecompositionReproducesTheMatrix()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            // Order 5 goes through DLASDQ, order 40 through the divide and conquer.
+            foreach (int n in new[] { 5, 40 })
+            {
+                var d0 = new double[n];
+                var e0 = new double[n - 1];
+                for (int i = 0; i < n; i++) d0[i] = 1 + System.Math.Abs(System.Math.Sin(3 * i));
+                for (int i = 0; i < n - 1; i++) e0[i] = System.Math.Cos(2 * i);
+                var d = new Array1D<double>((double[])d0.Clone());
+                var e = new Array1D<double>((double[])e0.Clone());
+                var u = new Array2D<double>(n, n);
+                var vt = new Array2D<double>(n, n);
+                RQ.O(MatrixTriangle.Upper, 'I', n, d, e, u, vt, new Array1D<double>(1), new Array1D<int>(1),
+                    new Array1D<double>(3 * n * n + 4 * n), new Array1D<int>(8 * n), out int info);
+                Assert.Equal(0, info);
+                for (int i = 0; i < n; i++)
+                    for (int j = 0; j < n; j++)
+                    {
+                        double b = 0;
+                        for (int k = 0; k < n; k++) b += u[i, k] * d[k] * vt[k, j];
+                        double expected = i == j ? d0[i] : j == i + 1 ? e0[i] : 0.0;
+                        Assert.Equal(expected, b, 10);
+                    }
+                for (int k = 1; k < n; k++) Assert.True(d[k - 1] >= d[k]);
+            }
+        }
     }
 }
