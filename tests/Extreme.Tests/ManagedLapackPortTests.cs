@@ -229,5 +229,78 @@ namespace Extreme.Tests
                 for (int k = 1; k < n; k++) Assert.True(d[k - 1] >= d[k]);
             }
         }
+    
+        [Fact]
+        public void GeneralEigenvectorsSatisfyTheEigenEquation()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            int n = 6;
+            var av = new double[n, n];
+            for (int i = 0; i < n; i++)
+                for (int j = 0; j < n; j++)
+                    av[i, j] = System.Math.Sin(1 + i + 3 * j) + (j == (i + 1) % n ? 2 : 0);
+            var a = new Array2D<double>(n, n);
+            for (int i = 0; i < n; i++)
+                for (int j = 0; j < n; j++)
+                    a[i, j] = av[i, j];
+            var wr = new Array1D<double>(n);
+            var wi = new Array1D<double>(n);
+            var vr = new Array2D<double>(n, n);
+            var work = new Array1D<double>(1);
+            RQ.Z('N', 'V', n, a, wr, wi, new Array2D<double>(1, 1), vr, work, -1, out int info);
+            int lwork = (int)work[0];
+            RQ.Z('N', 'V', n, a, wr, wi, new Array2D<double>(1, 1), vr, new Array1D<double>(lwork), lwork, out info);
+            Assert.Equal(0, info);
+            bool complexPair = false;
+            for (int k = 0; k < n; k++)
+            {
+                // A real eigenvalue has its vector in column k; a pair (wi > 0 first) has the real
+                // part in column k and the imaginary part in column k + 1.
+                double[] re = new double[n], im = new double[n];
+                for (int i = 0; i < n; i++)
+                {
+                    re[i] = vr[i, k];
+                    im[i] = wi[k] > 0 ? vr[i, k + 1] : wi[k] < 0 ? -vr[i, k] : 0;
+                    if (wi[k] < 0) re[i] = vr[i, k - 1];
+                }
+                if (wi[k] != 0) complexPair = true;
+                for (int i = 0; i < n; i++)
+                {
+                    double sre = 0, sim = 0;
+                    for (int j = 0; j < n; j++) { sre += av[i, j] * re[j]; sim += av[i, j] * im[j]; }
+                    Assert.Equal(wr[k] * re[i] - wi[k] * im[i], sre, 10);
+                    Assert.Equal(wr[k] * im[i] + wi[k] * re[i], sim, 10);
+                }
+            }
+            Assert.True(complexPair);
+        }
+
+        [Fact]
+        public void QrFactorizationReproducesTheMatrix()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            int m = 5, n = 3;
+            var av = new double[m, n];
+            var a = new Array2D<double>(m, n);
+            for (int i = 0; i < m; i++)
+                for (int j = 0; j < n; j++)
+                    a[i, j] = av[i, j] = System.Math.Cos(i * n + j) + (i == j ? 3 : 0);
+            var tau = new Array1D<double>(n);
+            RQ.V(m, n, a, tau, new Array1D<double>(64 * n), 64 * n, out int info);
+            Assert.Equal(0, info);
+            var r = new double[n, n];
+            for (int i = 0; i < n; i++)
+                for (int j = i; j < n; j++)
+                    r[i, j] = a[i, j];
+            RQ.DORGQR(m, n, n, a, tau, new Array1D<double>(64 * n), 64 * n, out info);
+            Assert.Equal(0, info);
+            for (int i = 0; i < m; i++)
+                for (int j = 0; j < n; j++)
+                {
+                    double qr = 0;
+                    for (int k = 0; k <= j; k++) qr += a[i, k] * r[k, j];
+                    Assert.Equal(av[i, j], qr, 12);
+                }
+        }
     }
 }
