@@ -302,5 +302,39 @@ namespace Extreme.Tests
                     Assert.Equal(av[i, j], qr, 12);
                 }
         }
+    
+        [Fact]
+        public void PivotedQrFactorizationReproducesThePermutedMatrix()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            // Order 150 runs the blocked steps (DLAQPS), the last columns the unblocked ones (DLAQP2).
+            foreach (int n in new[] { 5, 150 })
+            {
+                int m = n + 1;
+                var av = new double[m, n];
+                var a = new Array2D<double>(m, n);
+                for (int i = 0; i < m; i++)
+                    for (int j = 0; j < n; j++)
+                        a[i, j] = av[i, j] = System.Math.Sin(i * 7 + j * j + 0.3 * i * j);
+                var jpvt = new Array1D<int>(n);
+                var tau = new Array1D<double>(n);
+                var work = new Array1D<double>(1);
+                RQ.O(m, n, a, jpvt, tau, work, -1, out int info);
+                int lwork = (int)work[0];
+                RQ.O(m, n, a, jpvt, tau, new Array1D<double>(lwork), lwork, out info);
+                Assert.Equal(0, info);
+                var r = new double[n, n];
+                for (int i = 0; i < n; i++) for (int j = i; j < n; j++) r[i, j] = a[i, j];
+                RQ.DORGQR(m, n, n, a, tau, new Array1D<double>(64 * n), 64 * n, out info);
+                for (int i = 0; i < m; i++)
+                    for (int j = 0; j < n; j++)
+                    {
+                        double qr = 0;
+                        for (int k = 0; k <= j; k++) qr += a[i, k] * r[k, j];
+                        Assert.Equal(av[i, jpvt[j] - 1], qr, 10);
+                    }
+                for (int k = 1; k < n; k++) Assert.True(System.Math.Abs(r[k - 1, k - 1]) >= System.Math.Abs(r[k, k]) - 1e-12);
+            }
+        }
     }
 }
