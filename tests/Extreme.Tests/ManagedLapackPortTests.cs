@@ -336,5 +336,25 @@ namespace Extreme.Tests
                 for (int k = 1; k < n; k++) Assert.True(System.Math.Abs(r[k - 1, k - 1]) >= System.Math.Abs(r[k, k]) - 1e-12);
             }
         }
+    
+        [Fact]
+        public void ComplexLuFactorizationSolvesASmallSystem()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            // [1 i; 2 1] x = b for x = (2, 1 + i); the first pivot is the 2 in the second row.
+            var a = new Array2D<DoubleComplex>(2, 2);
+            a[0, 0] = 1; a[0, 1] = new DoubleComplex(0, 1); a[1, 0] = 2; a[1, 1] = 1;
+            var x = new[] { new DoubleComplex(2, 0), new DoubleComplex(1, 1) };
+            var b = new Array2D<DoubleComplex>(2, 1);
+            b[0, 0] = a[0, 0] * x[0] + a[0, 1] * x[1];
+            b[1, 0] = a[1, 0] * x[0] + a[1, 1] * x[1];
+            var ipiv = new Array1D<int>(2);
+            RQ.ZGETRF(2, 2, a, ipiv, out int info);
+            Assert.Equal(0, info);
+            Assert.Equal(2, ipiv[0]);
+            RQ.ZGETRS(TransposeOperation.None, 2, 1, a, ipiv, b, out info);
+            Assert.True(DoubleComplex.Abs(b[0, 0] - x[0]) < 1e-14);
+            Assert.True(DoubleComplex.Abs(b[1, 0] - x[1]) < 1e-14);
+        }
     }
 }
