@@ -623,11 +623,10 @@ namespace Extreme
                     }
                     else
                     {
-                        // The 2-by-2 entry used here is -kp + 1. The restoring loops read the
-                        // block marker from this value, so any change to it must change both sites
-                        // together.
-                        ipiv[k] = -kp + 1;
-                        ipiv[k - 1] = -kp + 1;
+                        // A 2-by-2 block stores the negated 1-based pivot, -(kp + 1), as the
+                        // solve and the restoring loops below read it.
+                        ipiv[k] = -(kp + 1);
+                        ipiv[k - 1] = -(kp + 1);
                     }
 
                     // Decrease K and return to the start of the main loop
@@ -677,7 +676,7 @@ namespace Extreme
                     jp = ipiv[j] - 1;
                     if (jp + 1 < 0)
                     {
-                        jp = -jp + 1 - 1;
+                        jp = -(jp + 1) - 1;
                         j += 1;
                     }
 
@@ -865,8 +864,8 @@ namespace Extreme
                     }
                     else
                     {
-                        ipiv[k] = -kp + 1;
-                        ipiv[k + 1] = -kp + 1;
+                        ipiv[k] = -(kp + 1);
+                        ipiv[k + 1] = -(kp + 1);
                     }
 
                     // Increase K and return to the start of the main loop
@@ -913,7 +912,7 @@ namespace Extreme
                     jp = ipiv[j] - 1;
                     if (jp + 1 < 0)
                     {
-                        jp = -jp + 1 - 1;
+                        jp = -(jp + 1) - 1;
                         j -= 1;
                     }
 

@@ -356,5 +356,62 @@ namespace Extreme.Tests
             Assert.True(DoubleComplex.Abs(b[0, 0] - x[0]) < 1e-14);
             Assert.True(DoubleComplex.Abs(b[1, 0] - x[1]) < 1e-14);
         }
+    
+        [Fact]
+        public void SymmetricIndefiniteFactorizationSolvesASystem()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            // Order 100 goes through the blocked panels (DLASYF), order 5 through DSYTF2.
+            foreach (int n in new[] { 5, 100 })
+                foreach (var uplo in new[] { MatrixTriangle.Upper, MatrixTriangle.Lower })
+                {
+                    var s = new double[n, n];
+                    for (int i = 0; i < n; i++)
+                        for (int j = i; j < n; j++)
+                            s[i, j] = s[j, i] = i == j ? System.Math.Sin(5 * i) : System.Math.Cos(i + 3 * j);
+                    var a = new Array2D<double>(n, n);
+                    var b = new Array2D<double>(n, 1);
+                    for (int i = 0; i < n; i++)
+                    {
+                        for (int j = 0; j < n; j++)
+                        {
+                            a[i, j] = s[i, j];
+                            b[i, 0] += s[i, j] * (j + 1);
+                        }
+                    }
+                    var ipiv = new Array1D<int>(n);
+                    RQ.O(uplo, n, a, ipiv, new Array1D<double>(64 * n), 64 * n, out int info);
+                    Assert.Equal(0, info);
+                    RQ.V(uplo, n, 1, a, ipiv, b, out info);
+                    Assert.Equal(0, info);
+                    for (int i = 0; i < n; i++)
+                        Assert.Equal(i + 1.0, b[i, 0], 8);
+                }
+        }
+    
+        [Fact]
+        public void BlockedHermitianIndefiniteFactorizationSolvesASystem()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            // Order 100 factors panels with 2 by 2 pivots, whose pivot entries the solve reads.
+            int n = 100;
+            foreach (var uplo in new[] { MatrixTriangle.Upper, MatrixTriangle.Lower })
+            {
+                var a = new Array2D<DoubleComplex>(n, n);
+                var b = new Array2D<DoubleComplex>(n, 1);
+                for (int i = 0; i < n; i++)
+                    for (int j = 0; j < n; j++)
+                    {
+                        a[i, j] = i == j ? System.Math.Sin(5 * i) : System.Math.Cos(System.Math.Min(i, j) + 3 * System.Math.Max(i, j));
+                        b[i, 0] += a[i, j] * (j + 1);
+                    }
+                var ipiv = new Array1D<int>(n);
+                RQ.O(uplo, n, a, ipiv, new Array1D<DoubleComplex>(64 * n), 64 * n, out int info);
+                Assert.Equal(0, info);
+                RQ.O(uplo, n, 1, a, ipiv, b, out info);
+                for (int i = 0; i < n; i++)
+                    Assert.True(DoubleComplex.Abs(b[i, 0] - (i + 1)) < 1e-8);
+            }
+        }
     }
 }
