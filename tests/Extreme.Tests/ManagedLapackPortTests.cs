@@ -413,5 +413,39 @@ namespace Extreme.Tests
                     Assert.True(DoubleComplex.Abs(b[i, 0] - (i + 1)) < 1e-8);
             }
         }
+    
+        [Fact]
+        public void SingularValueDecompositionReproducesTheMatrix()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            // Tall and wide shapes, all and leading vectors; 30 by 40 runs the divide and conquer.
+            foreach (var (m, n, jobz) in new[] { (5, 3, 'A'), (3, 5, 'A'), (30, 40, 'S'), (40, 30, 'O') })
+            {
+                int k = System.Math.Min(m, n);
+                var av = new double[m, n];
+                var a = new Array2D<double>(m, n);
+                for (int i = 0; i < m; i++)
+                    for (int j = 0; j < n; j++)
+                        a[i, j] = av[i, j] = System.Math.Sin(i + 2 * j + 0.5 * i * j);
+                var s = new Array1D<double>(k);
+                var u = new Array2D<double>(m, jobz == 'A' ? m : k);
+                var vt = new Array2D<double>(jobz == 'A' ? n : k, n);
+                var work = new Array1D<double>(1);
+                var iwork = new Array1D<int>(8 * k);
+                RQ.Dgesdd(jobz, m, n, a, s, u, vt, work, -1, iwork, out int info);
+                int lwork = (int)work[0];
+                RQ.Dgesdd(jobz, m, n, a, s, u, vt, new Array1D<double>(lwork), lwork, iwork, out info);
+                Assert.Equal(0, info);
+                var uu = jobz == 'O' ? a : u;
+                for (int i = 0; i < m; i++)
+                    for (int j = 0; j < n; j++)
+                    {
+                        double usv = 0;
+                        for (int l = 0; l < k; l++) usv += uu[i, l] * s[l] * vt[l, j];
+                        Assert.Equal(av[i, j], usv, 10);
+                    }
+                for (int l = 1; l < k; l++) Assert.True(s[l - 1] >= s[l]);
+            }
+        }
     }
 }
