@@ -447,5 +447,68 @@ namespace Extreme.Tests
                 for (int l = 1; l < k; l++) Assert.True(s[l - 1] >= s[l]);
             }
         }
+    
+        [Fact]
+        public void ComplexEigenvectorsSatisfyTheEigenEquation()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            int n = 7;
+            var av = new DoubleComplex[n, n];
+            var a = new Array2D<DoubleComplex>(n, n);
+            for (int i = 0; i < n; i++)
+                for (int j = 0; j < n; j++)
+                    a[i, j] = av[i, j] = new DoubleComplex(System.Math.Sin(i + 2 * j), System.Math.Cos(3 * i - j));
+            var w = new Array1D<DoubleComplex>(n);
+            var vl = new Array2D<DoubleComplex>(n, n);
+            var vr = new Array2D<DoubleComplex>(n, n);
+            var work = new Array1D<DoubleComplex>(1);
+            RQ.Zgeev('V', 'V', n, a, w, vl, vr, work, -1, new Array1D<double>(2 * n), out int info);
+            int lwork = (int)work[0].Re;
+            RQ.Zgeev('V', 'V', n, a, w, vl, vr, new Array1D<DoubleComplex>(lwork), lwork, new Array1D<double>(2 * n), out info);
+            Assert.Equal(0, info);
+            for (int k = 0; k < n; k++)
+                for (int i = 0; i < n; i++)
+                {
+                    DoubleComplex av1 = DoubleComplex.Zero, va = DoubleComplex.Zero;
+                    for (int j = 0; j < n; j++)
+                    {
+                        av1 += av[i, j] * vr[j, k];
+                        va += DoubleComplex.Conjugate(vl[j, k]) * av[j, i];
+                    }
+                    Assert.True(DoubleComplex.Abs(av1 - w[k] * vr[i, k]) < 1e-10);
+                    Assert.True(DoubleComplex.Abs(va - w[k] * DoubleComplex.Conjugate(vl[i, k])) < 1e-10);
+                }
+        }
+
+        [Fact]
+        public void ComplexSingularValueDecompositionReproducesTheMatrix()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            foreach (var (m, n, jobz) in new[] { (5, 3, 'A'), (3, 5, 'S') })
+            {
+                int k = System.Math.Min(m, n);
+                var av = new DoubleComplex[m, n];
+                var a = new Array2D<DoubleComplex>(m, n);
+                for (int i = 0; i < m; i++)
+                    for (int j = 0; j < n; j++)
+                        a[i, j] = av[i, j] = new DoubleComplex(System.Math.Sin(i + 2 * j), System.Math.Cos(i * j));
+                var s = new Array1D<double>(k);
+                var u = new Array2D<DoubleComplex>(m, jobz == 'A' ? m : k);
+                var vt = new Array2D<DoubleComplex>(jobz == 'A' ? n : k, n);
+                var work = new Array1D<DoubleComplex>(1);
+                var rwork = new Array1D<double>(k * System.Math.Max(5 * k + 7, 2 * System.Math.Max(m, n) + 2 * k + 1));
+                RQ.Zgesdd(jobz, m, n, a, s, u, vt, work, -1, rwork, new Array1D<int>(8 * k), out int info);
+                int lwork = (int)work[0].Re;
+                RQ.Zgesdd(jobz, m, n, a, s, u, vt, new Array1D<DoubleComplex>(lwork), lwork, rwork, new Array1D<int>(8 * k), out info);
+                Assert.Equal(0, info);
+                for (int i = 0; i < m; i++)
+                    for (int j = 0; j < n; j++)
+                    {
+                        DoubleComplex usv = DoubleComplex.Zero;
+                        for (int l = 0; l < k; l++) usv += u[i, l] * s[l] * vt[l, j];
+                        Assert.True(DoubleComplex.Abs(usv - av[i, j]) < 1e-10);
+                    }
+            }
+        }
     }
 }
