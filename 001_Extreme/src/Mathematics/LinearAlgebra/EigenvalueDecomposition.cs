@@ -223,7 +223,12 @@ namespace Extreme.Mathematics.LinearAlgebra
             var symmetric = (SymmetricMatrix)BaseMatrix;
             int n = symmetric.RowCount;
             if (!Overwrite)
-                symmetric = (SymmetricMatrix)symmetric.Clone();
+            {
+                // Matrix.Clone returns a dense copy; a symmetric copy is a shallow copy with its
+                // own storage.
+                symmetric = (SymmetricMatrix)symmetric.ShallowCopy();
+                symmetric.CloneData();
+            }
             DenseMatrix work = symmetric.ToDenseMatrix();
             Array2D<double> a = work.YF();
             double[] w = new double[n];
