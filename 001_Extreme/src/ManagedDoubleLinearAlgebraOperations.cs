@@ -855,7 +855,7 @@ namespace Extreme
 
 		/// <summary>
 		/// Descending order: x[N-i] becomes the dot product of column N-i with x[0..N-i], and those
-		/// lower-indexed entries are still original. The count i includes the diagonal.
+		/// lower-indexed entries are still original. The count N - i + 1 includes the diagonal.
 		/// </summary>
 		private static void UpperTransposeMultiply(int N, Array2D<double> a, ArraySlice<double> x)
 		{
@@ -864,18 +864,18 @@ namespace Extreme
 			{
 				Array1D<double> xArray = new Array1D<double>(x.Values, x.Offset);
 				for (int i = 1; i <= N; ++i)
-					xArray[N-i] = QQ.O(i, xArray, a.Column(N-i));
+					xArray[N-i] = QQ.O(N - i + 1, xArray, a.Column(N-i));
 			}
 			else
 			{
 				for (int i = 1; i <= N; ++i) 
-					x[N-i] = QQ.O(i, x, a.Column(N-i));
+					x[N-i] = QQ.O(N - i + 1, x, a.Column(N-i));
 			}
 		}
 
 		/// <summary>
-		/// The count i - 1 excludes the diagonal, and x[N-i] adds itself for the unit diagonal. The
-		/// last entry, x[0], needs no change, so i starts at 2.
+		/// The count N - i excludes the diagonal, and x[N-i] adds itself for the unit diagonal. The
+		/// first entry, x[0], needs no change, so i stops at N - 1.
 		/// </summary>
 		private static void UpperTransposeUnitMultiply(int N, Array2D<double> a, ArraySlice<double> x)
 		{
@@ -883,12 +883,12 @@ namespace Extreme
 			if (x.Stride == 1)
 			{
 				Array1D<double> xArray = new Array1D<double>(x.Values, x.Offset);
-                for (int i = 2; i <= N; ++i)
-                    xArray[N - i] = xArray[N - i] + QQ.O(i - 1, xArray, a.Column(N - i));
+                for (int i = 1; i < N; ++i)
+                    xArray[N - i] = xArray[N - i] + QQ.O(N - i, xArray, a.Column(N - i));
 			}
 			else
 			{
-				for (int i = 2; i <= N; ++i) x[N-i] = x[N-i] + QQ.O(i - 1, x, a.Column(N-i));
+				for (int i = 1; i < N; ++i) x[N-i] = x[N-i] + QQ.O(N - i, x, a.Column(N-i));
 			}
 		}
 
@@ -955,11 +955,11 @@ namespace Extreme
 			if (x.Stride == 1)
 			{
 				Array1D<double> xArray = new Array1D<double>(x.Values, x.Offset);
-				for (int i = 0; i < N; ++i) xArray[i] = QQ.O(i + 1, xArray.From(i), a.ColumnFrom(i, i));
+				for (int i = 0; i < N; ++i) xArray[i] = QQ.O(N - i, xArray.From(i), a.ColumnFrom(i, i));
 			}
 			else
 			{
-				for (int i = 0; i < N; ++i) x[i] = QQ.O(i + 1, x.From(i), a.ColumnFrom(i, i));
+				for (int i = 0; i < N; ++i) x[i] = QQ.O(N - i, x.From(i), a.ColumnFrom(i, i));
 			}
 		}
 
@@ -973,15 +973,15 @@ namespace Extreme
 			if (x.Stride == 1)
 			{
 				Array1D<double> xArray = new Array1D<double>(x.Values, x.Offset);
-				for (int i = 1; i < N; ++i)
+				for (int i = 0; i < N - 1; ++i)
 				{
-					xArray[i] = xArray[i] + QQ.O(i, xArray.From((i+1)), a.ColumnFrom((i + 1), i));
+					xArray[i] = xArray[i] + QQ.O(N - i - 1, xArray.From((i+1)), a.ColumnFrom((i + 1), i));
 				}
 			}
 			else
 			{
-				for (int i = 1; i < N; ++i) 
-					x[i] = x[i] + QQ.O(i, x.From(i + 1), a.ColumnFrom(i + 1, i));
+				for (int i = 0; i < N - 1; ++i) 
+					x[i] = x[i] + QQ.O(N - i - 1, x.From(i + 1), a.ColumnFrom(i + 1, i));
 			}
 		}
 

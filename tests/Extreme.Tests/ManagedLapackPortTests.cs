@@ -510,5 +510,34 @@ namespace Extreme.Tests
                     }
             }
         }
+    
+        [Fact]
+        public void TransposedTriangularVectorProductsUseTheWholeTriangle()
+        {
+            var ops = new ManagedDoubleLinearAlgebraOperations();
+            int n = 4;
+            var a = new Array2D<double>(n, n);
+            for (int i = 0; i < n; i++)
+                for (int j = 0; j < n; j++)
+                    a[i, j] = 1 + i + 2 * j;
+            foreach (var tri in new[] { MatrixTriangle.Lower, MatrixTriangle.Upper })
+                foreach (var diag in new[] { MatrixDiagonal.UnitDiagonal, MatrixDiagonal.NonUnitDiagonal })
+                {
+                    var x = new Array1D<double>(new double[] { 1, -1, 2, 3 });
+                    ops.TriangularMultiplyInPlace(tri, TransposeOperation.Transpose, diag, n, a, x);
+                    double[] x0 = { 1, -1, 2, 3 };
+                    for (int j = 0; j < n; j++)
+                    {
+                        double s = 0;
+                        for (int i = 0; i < n; i++)
+                        {
+                            bool stored = tri == MatrixTriangle.Lower ? i > j : i < j;
+                            double aij = i == j ? (diag == MatrixDiagonal.UnitDiagonal ? 1 : a[i, j]) : stored ? a[i, j] : 0;
+                            s += aij * x0[i];
+                        }
+                        Assert.Equal(s, x[j], 12);
+                    }
+                }
+        }
     }
 }
