@@ -250,18 +250,30 @@ Partial Friend NotInheritable Class ReportWriter
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         ApplicationContexts = Records
         _panel = Frm
+        ' Rulers 1 to 15 of the report's tables; no fragment sets their tab stops, so the tables
+        ' keep the document's default tabs.
+        ReDim Rulers(15)
         ReadSettings()
-        InitializeLevels()
-        ComputeStatistics()
-        ComputeAdjustments()
+        ' A failed check (of the settings, or of the rows read: no group, too few comparables) ends
+        ' the run with its message in the notes.
+        If Len(_comment) = 0 Then ComputeStatistics()
+        If Len(_comment) > 0 Then
+            RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _comment)
+            Exit Sub
+        End If
         BuildSummarySection()
-        BuildDetailSection()
-        WriteReport()
-        GenerateReport()
-        BuildBoxPlotData()
-        WriteSectionHeader()
-        BuildSalePriceChart()
-        WriteSalePriceHeader()
+        ' Each group (subject) gets its comparables' adjustments and its own sections.
+        For ActiveLabelIndex = 1 To LabelCount
+            ComputeAdjustments()
+            BuildDetailSection()
+            WriteReport()
+            GenerateReport()
+            InitializeLevels()
+            BuildBoxPlotData()
+            WriteSectionHeader()
+            BuildSalePriceChart()
+            WriteSalePriceHeader()
+        Next ActiveLabelIndex
     End Sub
 End Class
 End Namespace
