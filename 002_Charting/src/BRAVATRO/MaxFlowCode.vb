@@ -256,7 +256,7 @@ Public NotInheritable Class MaxFlowCode
         Dim Sample1 As Integer
 
         Sample1 = 0
-        Result = ParserHelpers.VarInList(Sample1, DidNow(Col).List(0))
+        Result = ParserHelpers.ParseVariable(Sample1, DidNow(Col).List(0))
 
         Select Case Result
             Case Is > 0
@@ -264,7 +264,7 @@ Public NotInheritable Class MaxFlowCode
                 c(JCount).Var.VarNo = Result
                 c(JCount).Fixed = 0
                 c(JCount).Var.DataType = CType(ExportHelpers.GetFieldValue(ImportSettings.VariableField.ColumnSpan, Result), ValueModule.DataKind)
-                StorageHelper.WarnVarType(c(JCount))
+                ExportHelpers.InitFactor(c(JCount))
         End Select
     End Sub
 

@@ -344,7 +344,7 @@ Public NotInheritable Class OutlierTests
         ReDim outlierData.GroupName(outlierData.NumGroups)
 
         For j3 As Integer = 1 To outlierData.NumGroups
-            outlierData.GroupName(j3) = groupList(CInt(groupRanks(j3)))
+            outlierData.GroupName(CInt(groupRanks(j3))) = groupList(j3)
         Next
 
     End Sub

@@ -251,7 +251,7 @@ Public NotInheritable Class ShortestRouteCode
         TempArray = RulerArray(LF).Values
         ' The variable is looked up from the first value of RulerArray(LF). When none is found,
         ' TopF and CountB are left unchanged.
-        Dim varNo As Integer = Charting.ParserHelpers.FindVariable(MyDT, TempArray(0))
+        Dim varNo As Integer = Charting.ParserHelpers.ParseVariable(MyDT, TempArray(0))
         If varNo > 0 Then
             ' CountB is advanced before use, so TopF needs room for one more entry and slot 0 is
             ' never filled here.
@@ -259,7 +259,7 @@ Public NotInheritable Class ShortestRouteCode
             TopF(CountB).Var.VarNo = varNo
             TopF(CountB).Fixed = 0
             TopF(CountB).Var.DataType = Charting.ExportHelpers.GetFieldValue(Charting.ImportSettings.VariableField.ColumnSpan, varNo)
-            Call Charting.StorageHelper.InitFactor(TopF(CountB))
+            Call Charting.ExportHelpers.InitFactor(TopF(CountB))
         End If
 
     End Sub

@@ -80,7 +80,7 @@ Namespace BRAVATRO
             Result(2).InternalType = Enums._InternalType.Text
             Result(3).VarNo = KVarCost
             Result(3).InternalType = Enums._InternalType.Numeric
-            Dim VarType As Integer = ExportHelpers.GetTypeOfVariable()
+            Dim VarType As Integer = ExportHelpers.GetMaxMissingAllowed()
             FirstP = 0
             MaxW = 0
             ' Set up captions
@@ -288,7 +288,7 @@ Namespace BRAVATRO
                 Factor(NF).Var.VarNo = FV
                 Factor(NF).Fixed = 0
                 Factor(NF).Var.DataType = CType(ExportHelpers.GetFieldValue(ImportSettings.VariableField.ColumnSpan, FV), ValueModule.DataKind)
-                StorageHelper.SetFactorType(Factor(NF))
+                ExportHelpers.InitFactor(Factor(NF))
             End If
         End Sub
 

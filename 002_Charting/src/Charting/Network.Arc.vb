@@ -6,7 +6,7 @@ Partial Module Network
     ''' maximal-flow problem): its end nodes as indices (StartNode/EndNode, FromNode/ToNode,
     ''' FromObs/ToObs) and as the cell values they came from (StartLabel/EndLabel,
     ''' FromValue/ToValue, FromK/ToK), its length, cost or capacity, the flow found and whether
-    ''' the shortest route uses it.
+    ''' the shortest route uses it; the flow's bounds in the transshipment problem.
     ''' </summary>
     Public Structure Arc
         Public RowNumber As Integer
@@ -28,6 +28,8 @@ Partial Module Network
         Public Capacity As Double
         Public Flow As Double
         Public Used As Integer
+        Public UpperLimit As Double
+        Public LowerLimit As Double
     End Structure
 
 End Module
