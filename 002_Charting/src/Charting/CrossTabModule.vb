@@ -105,5 +105,9 @@ Module CrossTabModule
 
   End Structure
 
+  ''' <summary>The descriptive tables' settings of a run (DescTables11, DescTablesToDatabase keep one; nothing reads it yet).</summary>
+  Public Class ConfigSettings
+  End Class
+
 End Module
 End Namespace

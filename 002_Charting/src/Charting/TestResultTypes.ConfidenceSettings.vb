@@ -1,0 +1,14 @@
+Namespace Charting
+Partial Module TestResultTypes
+
+    ''' <summary>
+    ''' The confidence settings of a one-sample analysis: the tolerance and the significance level
+    ''' its intervals and tests are computed for.
+    ''' </summary>
+    Public Structure ConfidenceSettings
+        Public Tolerance As Double
+        Public SignificanceLevel As Double
+    End Structure
+
+End Module
+End Namespace
