@@ -13,7 +13,7 @@ Partial Public NotInheritable Class Props2corr2014
         Dim Q As MatrixPrinter.MatrixTable
         Dim i As Integer
 
-        Call Q.ApplyDefaults()
+        Call Q.Initialize()
         Q.SectionTitle2 = StringTable2.GetText(618699)
         Q.SectionTreeTitleAdd2 = _crossTab.SectionAddLong
         Q.HeaderStyle = _crossTab.Bp(1).ValueLabels

@@ -71,7 +71,7 @@ Namespace Charting
                         End If
                         If ct >= tr Then
                             tr = ct
-                            .Mode = z
+                            .ModeValue = z
                         End If
                     Next i
 
@@ -86,8 +86,8 @@ Namespace Charting
                             .CutValue = .CutOrMedian
                             .Text = FormatHelpers.FormatNumber(.CutOrMedian, _labelText)
                         Case ProbabilityCalculator.StatisticKind.Mode
-                            .CutValue = .Mode
-                            .Text = FormatHelpers.FormatNumber(.Mode, _labelText)
+                            .CutValue = .ModeValue
+                            .Text = FormatHelpers.FormatNumber(.ModeValue, _labelText)
                         Case ProbabilityCalculator.StatisticKind.Custom
                             .CutValue = .CustomCut
                             .Text = CStr(.CustomCut)

@@ -95,13 +95,13 @@ Partial Friend NotInheritable Class DescriptiveStats
 		Dim phase As ProbabilityCalculator.NodePhase
 		For phase = ProbabilityCalculator.NodePhase.PrimaryExact To ProbabilityCalculator.NodePhase.PrimaryCorrected
 			If _items(phase).Selected Then
-				_items(phase).validRowsCount = _currentItem.RowCount
+				_items(phase).TotalCount = _currentItem.RowCount
 				_items(phase).Counts = _currentItem.Counts.Clone
-				_items(phase).RunCount = _currentItem.RunCount
-				_items(phase).ExpectedRuns = _currentItem.ExpectedRuns
+				_items(phase).Runs = _currentItem.RunCount
+				_items(phase).MeanRuns = _currentItem.ExpectedRuns
 				_items(phase).DegreesOfFreedom = _currentItem.DegreesOfFreedom
 				_items(phase).MaxRuns = _currentItem.MaxRuns
-				_items(phase).CategoryCount = _currentItem.CategoryCount
+				_items(phase).GroupCount = _currentItem.CategoryCount
 
 				Select Case _currentItem.Mode
 
@@ -110,7 +110,7 @@ Partial Friend NotInheritable Class DescriptiveStats
 							Case ProbabilityCalculator.NodePhase.PrimaryExact
 								' The exact probability is computed only up to _maxValue rows.
 								' Above that, this node keeps no new probability.
-								If _items(phase).validRowsCount <= _maxValue Then
+								If _items(phase).TotalCount <= _maxValue Then
 									ProbabilityCalculator.ComputeIntervalProbability(_items(1))
 								End If
 							Case ProbabilityCalculator.NodePhase.PrimaryApproximate
@@ -144,14 +144,14 @@ Partial Friend NotInheritable Class DescriptiveStats
 		' to them.
 		For secondaryPhase As ProbabilityCalculator.NodePhase = ProbabilityCalculator.NodePhase.SecondaryExact To ProbabilityCalculator.NodePhase.SecondaryCorrected
 			If _items(secondaryPhase).Selected Then
-				_items(secondaryPhase).validRowsCount = _currentItem.SecondaryRowCount
-				_items(secondaryPhase).ExpectedRuns = _currentItem.SecondaryExpectedRuns
+				_items(secondaryPhase).TotalCount = _currentItem.SecondaryRowCount
+				_items(secondaryPhase).MeanRuns = _currentItem.SecondaryExpectedRuns
 				_items(secondaryPhase).DegreesOfFreedom = _currentItem.SecondaryDegreesOfFreedom
 				_items(secondaryPhase).MaxRuns = _currentItem.SecondaryMaxRuns
-				_items(secondaryPhase).RunCount = _currentItem.SecondaryRunCount
+				_items(secondaryPhase).Runs = _currentItem.SecondaryRunCount
 				Select Case secondaryPhase
 					Case ProbabilityCalculator.NodePhase.SecondaryExact
-						If _items(secondaryPhase).validRowsCount <= _maxValue Then
+						If _items(secondaryPhase).TotalCount <= _maxValue Then
 							ProbabilityCalculator.ComputeRangeProbability(_items(4))
 						End If
 					Case ProbabilityCalculator.NodePhase.SecondaryApproximate

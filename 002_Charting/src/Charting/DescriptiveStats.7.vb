@@ -68,15 +68,15 @@ Partial Friend NotInheritable Class DescriptiveStats
 
         ' The StandardDeviation limit of 25 rows is tested first, so a standard-deviation section
         ' over both limits shows only this message. Neither warning path writes the table.
-        If (phase = ProbabilityCalculator.NodePhase.StandardDeviation) And _items(phase).validRowsCount > 25 Then
+        If (phase = ProbabilityCalculator.NodePhase.StandardDeviation) And _items(phase).TotalCount > 25 Then
             ReportPrinter.Commit(_heType)
             ReportPrinter.WriteCell(StringTable2.GetText(1178792), 0, _heType)
-        ElseIf ((phase = ProbabilityCalculator.NodePhase.Count) Or (phase = ProbabilityCalculator.NodePhase.StandardDeviation)) And _items(phase).validRowsCount > _maxValue Then
+        ElseIf ((phase = ProbabilityCalculator.NodePhase.Count) Or (phase = ProbabilityCalculator.NodePhase.StandardDeviation)) And _items(phase).TotalCount > _maxValue Then
             ReportPrinter.Commit(_heType)
             ReportPrinter.WriteCell(StringTable2.GetText(1178911) & _maxValue & StringTable2.GetText(1179022), 0, _heType)
         Else
             ReportPrinter.WriteCell(StringTable2.GetText(1179109), 0, _heType)
-            ReportPrinter.WriteCell(StringTable2.GetText(1179164) & FormatHelpers.FormatNumber(_items(phase).Estimate, _defaultText), 0, _heType)
+            ReportPrinter.WriteCell(StringTable2.GetText(1179164) & FormatHelpers.FormatNumber(_items(phase).Runs, _defaultText), 0, _heType)
             ReportPrinter.Commit(_heType)
             ReportPrinter.SetPosition(_heType, 1, 1)
 
@@ -94,15 +94,15 @@ Partial Friend NotInheritable Class DescriptiveStats
                     ReportPrinter.WriteRecord(StringTable2.GetText(403633), 0, StringTable2.GetText(118599), 0, StringTable2.GetText(118599), 0, StringTable2.GetText(50052), 0, StringTable2.GetText(505461), 0, StringTable2.GetText(505257), 0, StringTable2.GetText(803010), 0, _heType)
                     ReportPrinter.WriteRecord(StringTable2.GetText(711300), 0, StringTable2.GetText(118599), 0, StringTable2.GetText(118599), 0, StringTable2.GetText(50052), 0, StringTable2.GetText(1179227), 0, StringTable2.GetText(803040), 0, StringTable2.GetText(710204), 0, _heType)
                     ReportPrinter.WriteRecord(StringTable2.GetText(1179238), 0, StringTable2.GetText(1179261), 0, StringTable2.GetText(1179266), 0, StringTable2.GetText(694227), 0, StringTable2.GetText(1179271), 0, StringTable2.GetText(527484), 0, (StringTable2.GetText(813061) & _minValue & StringTable2.GetText(269294)), 0, _heType)
-                    _cellValues(2) = FormatHelpers.FormatNumber(_items(phase).GroupSizes(1), 0)
-                    _cellValues(3) = FormatHelpers.FormatNumber(_items(phase).GroupSizes(2), 0)
+                    _cellValues(2) = FormatHelpers.FormatNumber(_items(phase).Counts(1), 0)
+                    _cellValues(3) = FormatHelpers.FormatNumber(_items(phase).Counts(2), 0)
                 Case ProbabilityCalculator.NodePhase.Mean, ProbabilityCalculator.NodePhase.MeanWithInterval
                     ReportPrinter.ApplyTabsToSelection(_rulers(3), _heType)
                     ReportPrinter.WriteRecord(StringTable2.GetText(403633), 0, StringTable2.GetText(118599), 0, StringTable2.GetText(118599), 0, StringTable2.GetText(50052), 0, StringTable2.GetText(505461), 0, StringTable2.GetText(118599), 0, StringTable2.GetText(50052), 0, StringTable2.GetText(505257), 0, StringTable2.GetText(803010), 0, _heType)
                     ReportPrinter.WriteRecord(StringTable2.GetText(711300), 0, StringTable2.GetText(118599), 0, StringTable2.GetText(118599), 0, StringTable2.GetText(50052), 0, StringTable2.GetText(1179227), 0, StringTable2.GetText(118599), 0, StringTable2.GetText(50052), 0, StringTable2.GetText(803040), 0, StringTable2.GetText(710204), 0, _heType)
                     ReportPrinter.WriteRecord(StringTable2.GetText(1179238), 0, StringTable2.GetText(1179261), 0, StringTable2.GetText(1179266), 0, StringTable2.GetText(694227), 0, StringTable2.GetText(1179271), 0, StringTable2.GetText(400239), 0, StringTable2.GetText(447634), 0, StringTable2.GetText(527484), 0, (StringTable2.GetText(813061) & _minValue & StringTable2.GetText(269294)), 0, _heType)
-                    _cellValues(2) = FormatHelpers.FormatNumber(_items(phase).GroupSizes(1), 0)
-                    _cellValues(3) = FormatHelpers.FormatNumber(_items(phase).GroupSizes(2), 0)
+                    _cellValues(2) = FormatHelpers.FormatNumber(_items(phase).Counts(1), 0)
+                    _cellValues(3) = FormatHelpers.FormatNumber(_items(phase).Counts(2), 0)
                 Case ProbabilityCalculator.NodePhase.StandardDeviation
                     ReportPrinter.ApplyTabsToSelection(_rulers(4), _heType)
                     ReportPrinter.WriteCell(StringTable2.GetText(403633), 0, StringTable2.GetText(271949), 0, StringTable2.GetText(505461), 0, StringTable2.GetText(505257), 0, StringTable2.GetText(803010), 0, _heType)
@@ -116,32 +116,32 @@ Partial Friend NotInheritable Class DescriptiveStats
             End Select
 
             ReportPrinter.SetPosition(_heType, 0, 0)
-            _cellValues(4) = FormatHelpers.FormatNumber(_items(phase).validRowsCount, 0)
+            _cellValues(4) = FormatHelpers.FormatNumber(_items(phase).TotalCount, 0)
             _cellValues(5) = FormatHelpers.FormatNumber(_items(phase).DegreesOfFreedom, 0)
-            _cellValues(6) = FormatHelpers.FormatNumber(_items(phase).FirstStatistic, _bodyText)
-            _cellValues(7) = FormatHelpers.FormatNumber(_items(phase).SecondStatistic, _footerText)
-            _cellValues(8) = FormatHelpers.FormatNumber(_items(phase).FirstProbability, _captionText)
-            ' The value -1.7E+308 in FirstProbability is a sentinel. When it is present, this
+            _cellValues(6) = FormatHelpers.FormatNumber(_items(phase).StdDev, _bodyText)
+            _cellValues(7) = FormatHelpers.FormatNumber(_items(phase).Z, _footerText)
+            _cellValues(8) = FormatHelpers.FormatNumber(_items(phase).ProbLower, _captionText)
+            ' The value -1.7E+308 in ProbLower is a sentinel. When it is present, this
             ' decision cell and the two below are left blank, because all three checks test
-            ' FirstProbability. A probability strictly below _minValue takes the first text, and
+            ' ProbLower. A probability strictly below _minValue takes the first text, and
             ' one equal to _minValue takes the second.
-            If _items(phase).FirstProbability <> -1.7E+308 Then
-                _cellValues(9) = If(_items(phase).FirstProbability < _minValue, StringTable2.GetText(275725), StringTable2.GetText(275732))
+            If _items(phase).ProbLower <> -1.7E+308 Then
+                _cellValues(9) = If(_items(phase).ProbLower < _minValue, StringTable2.GetText(275725), StringTable2.GetText(275732))
             Else
                 _cellValues(9) = ""
             End If
-            _cellValues(10) = FormatHelpers.FormatNumber(_items(phase).SecondProbability, _captionText)
-            ' This tests FirstProbability, not SecondProbability, so all three decision cells
+            _cellValues(10) = FormatHelpers.FormatNumber(_items(phase).ProbUpper, _captionText)
+            ' This tests ProbLower, not ProbUpper, so all three decision cells
             ' blank together.
-            If _items(phase).FirstProbability <> -1.7E+308 Then
-                _cellValues(11) = If(_items(phase).SecondProbability < _minValue, StringTable2.GetText(275725), StringTable2.GetText(275732))
+            If _items(phase).ProbLower <> -1.7E+308 Then
+                _cellValues(11) = If(_items(phase).ProbUpper < _minValue, StringTable2.GetText(275725), StringTable2.GetText(275732))
             Else
                 _cellValues(11) = ""
             End If
-            _cellValues(12) = FormatHelpers.FormatNumber(_items(phase).ThirdProbability, _captionText)
-            ' This also tests FirstProbability, for the same reason.
-            If _items(phase).FirstProbability <> -1.7E+308 Then
-                _cellValues(13) = If(_items(phase).ThirdProbability < _minValue, StringTable2.GetText(275725), StringTable2.GetText(275732))
+            _cellValues(12) = FormatHelpers.FormatNumber(_items(phase).ProbTwoSided, _captionText)
+            ' This also tests ProbLower, for the same reason.
+            If _items(phase).ProbLower <> -1.7E+308 Then
+                _cellValues(13) = If(_items(phase).ProbTwoSided < _minValue, StringTable2.GetText(275725), StringTable2.GetText(275732))
             Else
                 _cellValues(13) = ""
             End If
@@ -184,10 +184,10 @@ Partial Friend NotInheritable Class DescriptiveStats
                             ' The separator follows every entry except the last one overall. Entry
                             ' 10 still gets one when a second line follows, which is when maxk2 <
                             ' maxkp2.
-                            firstLine &= (StringTable2.GetText(513502) & kk2 & StringTable2.GetText(180058) & _items(phase).GroupSizes(kk2)) & If(kk2 < maxk2 Or maxk2 < maxkp2, StringTable2.GetText(280137), "")
+                            firstLine &= (StringTable2.GetText(513502) & kk2 & StringTable2.GetText(180058) & _items(phase).Counts(kk2)) & If(kk2 < maxk2 Or maxk2 < maxkp2, StringTable2.GetText(280137), "")
                         Next kk2
                         For kk2 = 11 To maxkp2
-                            secondLine &= (StringTable2.GetText(513502) & kk2 & StringTable2.GetText(180058) & _items(phase).GroupSizes(kk2)) & If(kk2 < maxkp2, StringTable2.GetText(280137), "")
+                            secondLine &= (StringTable2.GetText(513502) & kk2 & StringTable2.GetText(180058) & _items(phase).Counts(kk2)) & If(kk2 < maxkp2, StringTable2.GetText(280137), "")
                         Next kk2
                         If _items(phase).GroupCount > maxkp2 Then
                             secondLine &= (StringTable2.GetText(1179450))
