@@ -20,8 +20,8 @@ Partial Public NotInheritable Class Prop2Inference2014
         ' list must hold exactly the flags tested below.
         _offsets = New Integer(9) {_options.PasteResults, _options.ResultsReport, _options.ReportOptions, _options.Labels_Tab, _options.Title, _options.SubTitle, _options.FirstFooter, _options.SecondFooter, _options.SpecialNotes_Tab, _options.PaperSizeDesc}
         ' Set before any FillResult call, so every line of the section gets the same value. For
-        ' example, if CountCharArray returns 3, PR00 is 11.
-        _options.PR00 = headerLines + CountCharArray(_offsets)
+        ' example, if DimLen returns 3, PR00 is 11.
+        _options.PR00 = headerLines + DimLen(_offsets)
         If _options.PasteResults <> 0 Then
             ' Each flag is paired with one fixed lnumber, and here they are not ascending (76, 77,
             ' then 70 to 75). Output order follows the If blocks, not lnumber, so keep each flag
@@ -76,7 +76,7 @@ Partial Public NotInheritable Class Prop2Inference2014
         _offsets = New Integer(2) {_options.ReportLanguageDec, _options.DecimalPointDec, _options.ApplyEditFormats}
         ' PR00 is recomputed from this section's flags only, so a value from the previous section
         ' never carries over.
-        _options.PR00 = headerLines + CountCharArray(_offsets)
+        _options.PR00 = headerLines + DimLen(_offsets)
         If _options.ReportLanguageDec <> 0 Then
             lnumber = 82
             Charting.ReportWriter3.FillResult(lnumber, _options, _bootOptions, _heReport)
@@ -95,7 +95,7 @@ Partial Public NotInheritable Class Prop2Inference2014
 
         _options.pagestart = 0
         _offsets = New Integer(2) {_options.Labels_Var1_Title_Grp, _options.Labels_Var2_Title_Grp, _options.Labels_Subtitle_Grp}
-        _options.PR00 = headerLines + CountCharArray(_offsets)
+        _options.PR00 = headerLines + DimLen(_offsets)
         If _options.Labels_Var1_Title_Grp <> 0 Then
             lnumber = 87
             Charting.ReportWriter3.FillResult(lnumber, _options, _bootOptions, _heReport)
@@ -115,7 +115,7 @@ Partial Public NotInheritable Class Prop2Inference2014
         _options.pagestart = 0
         ' Three elements again, matching the three If blocks below.
         _offsets = New Integer(2) {_options.ConditionsTitle, _options.CIDisplay, _options.PresentPValue}
-        _options.PR00 = headerLines + CountCharArray(_offsets)
+        _options.PR00 = headerLines + DimLen(_offsets)
         If _options.ConditionsTitle <> 0 Then
             lnumber = 92
             Charting.ReportWriter3.FillResult(lnumber, _options, _bootOptions, _heReport)
@@ -136,7 +136,7 @@ Partial Public NotInheritable Class Prop2Inference2014
         ' New Integer(3) holds four elements, and each of the four-flag sections below needs
         ' exactly four.
         _offsets = New Integer(3) {_options.Summ_Label, _options.Summ_Pvalue, _options.Summ_Test, _options.Summ_Interpretation}
-        _options.PR00 = headerLines + CountCharArray(_offsets)
+        _options.PR00 = headerLines + DimLen(_offsets)
         If _options.Summ_Label <> 0 Then
             lnumber = 159
             Charting.ReportWriter3.FillResult(lnumber, _options, _bootOptions, _heReport)
@@ -161,7 +161,7 @@ Partial Public NotInheritable Class Prop2Inference2014
         ' Sections are written in block order even where their line numbers are lower. This
         ' section (175 to 178) comes before the confidence interval section (127 to 130).
         _offsets = New Integer(3) {_options.Test_Instructions, _options.Test_Assumptions, _options.Test_Pvalue, _options.Test_Results}
-        _options.PR00 = headerLines + CountCharArray(_offsets)
+        _options.PR00 = headerLines + DimLen(_offsets)
         If _options.Test_Instructions <> 0 Then
             lnumber = 175
             Charting.ReportWriter3.FillResult(lnumber, _options, _bootOptions, _heReport)
@@ -184,7 +184,7 @@ Partial Public NotInheritable Class Prop2Inference2014
 
         _options.pagestart = 0
         _offsets = New Integer(3) {_options.CI_Instructions, _options.CI_Assumptions, _options.CI_Method, _options.CI_Results}
-        _options.PR00 = headerLines + CountCharArray(_offsets)
+        _options.PR00 = headerLines + DimLen(_offsets)
         If _options.CI_Instructions <> 0 Then
             lnumber = 127
             Charting.ReportWriter3.FillResult(lnumber, _options, _bootOptions, _heReport)
@@ -209,7 +209,7 @@ Partial Public NotInheritable Class Prop2Inference2014
         ' The data plot section writes 143 to 146 before the statistics plots write 111 to 114 and
         ' 101 to 104.
         _offsets = New Integer(3) {_options.Bargraph_Plot, _options.Pie_Plot, _options.Pareto_Plot, _options.Stackedbargraph_Plot}
-        _options.PR00 = headerLines + CountCharArray(_offsets)
+        _options.PR00 = headerLines + DimLen(_offsets)
         If _options.Bargraph_Plot <> 0 Then
             lnumber = 143
             Charting.ReportWriter3.FillResult(lnumber, _options, _bootOptions, _heReport)
@@ -234,7 +234,7 @@ Partial Public NotInheritable Class Prop2Inference2014
         ' suppresses or doubles the one here.
         _options.pagestart = 0
         _offsets = New Integer(3) {_options.MaxDiffprops_Plot, _options.DifferenceInprops_Plot, _options.IndividualProps_Plot, _options.StdErrOfDiff_Plot}
-        _options.PR00 = headerLines + CountCharArray(_offsets)
+        _options.PR00 = headerLines + DimLen(_offsets)
         If _options.MaxDiffprops_Plot <> 0 Then
             lnumber = 111
             Charting.ReportWriter3.FillResult(lnumber, _options, _bootOptions, _heReport)
@@ -257,7 +257,7 @@ Partial Public NotInheritable Class Prop2Inference2014
 
         _options.pagestart = 0
         _offsets = New Integer(3) {_options.MaxDiffNCPV_Plot, _options.DiffNCPV_Plot, _options.EstdifferenceNCPV_Plot, _options.EstStdErrNCPV_Plot}
-        _options.PR00 = headerLines + CountCharArray(_offsets)
+        _options.PR00 = headerLines + DimLen(_offsets)
         If _options.MaxDiffNCPV_Plot <> 0 Then
             lnumber = 101
             Charting.ReportWriter3.FillResult(lnumber, _options, _bootOptions, _heReport)

@@ -61,11 +61,11 @@ Partial Public NotInheritable Class Prop2Inference2014
             Select Case _options.AlternativeType
                 Case 1
                     Ht.Footers(Ht.FooterCount) = StringTable2.GetText(1080203) _
-                        & FormatHelpers.FormatValue(CStr(_options.HypothesizedValue), False) _
+                        & FormatHelpers.FormatValueText(CStr(_options.HypothesizedValue), False) _
                         & StringTable2.GetText(1080272)
                 Case 2
                     Ht.Footers(Ht.FooterCount) = StringTable2.GetText(1080203) _
-                        & FormatHelpers.FormatValue(CStr(_options.HypothesizedValue), False) & StringTable2.GetText(1080321)
+                        & FormatHelpers.FormatValueText(CStr(_options.HypothesizedValue), False) & StringTable2.GetText(1080321)
             End Select
         End If
 
@@ -116,13 +116,13 @@ Partial Public NotInheritable Class Prop2Inference2014
         With Ht.Blocks(1)
             Select Case d
                 Case 0
-                    TransferCells(.Cells, .Caption, .RowValues, .ColumnValues, True)
+                    TransferCells(.Cells, .GrandTotal, .RowTotals, .ColumnTotals, True)
                 Case 1
-                    WriteRowPercentages(.Cells, .Caption, .RowValues, .ColumnValues, True)
+                    WriteRowPercentages(.Cells, .GrandTotal, .RowTotals, .ColumnTotals, True)
                 Case 2
-                    WriteColumnPercentages(.Cells, .Caption, .RowValues, .ColumnValues, True)
+                    WriteColumnPercentages(.Cells, .GrandTotal, .RowTotals, .ColumnTotals, True)
                 Case 3
-                    WriteOverallPercentages(.Cells, .Caption, .RowValues, .ColumnValues, True)
+                    WriteOverallPercentages(.Cells, .GrandTotal, .RowTotals, .ColumnTotals, True)
             End Select
         End With
 
@@ -132,9 +132,9 @@ Partial Public NotInheritable Class Prop2Inference2014
             ReDim Ht.Footers(Ht.FooterCount)
             Select Case _options.AlternativeType
                 Case 1
-                    Ht.Footers(1) = StringTable2.GetText(1080203) & FormatHelpers.FormatValue(CStr(_options.HypothesizedValue), False) & StringTable2.GetText(1080272)
+                    Ht.Footers(1) = StringTable2.GetText(1080203) & FormatHelpers.FormatValueText(CStr(_options.HypothesizedValue), False) & StringTable2.GetText(1080272)
                 Case 2
-                    Ht.Footers(1) = StringTable2.GetText(1080203) & FormatHelpers.FormatValue(CStr(_options.HypothesizedValue), False) & StringTable2.GetText(1080321)
+                    Ht.Footers(1) = StringTable2.GetText(1080203) & FormatHelpers.FormatValueText(CStr(_options.HypothesizedValue), False) & StringTable2.GetText(1080321)
             End Select
         End If
 
@@ -204,28 +204,28 @@ Partial Public NotInheritable Class Prop2Inference2014
         If _options.ShowRiskRatio Then
             r = r + 1
             With Ht.Blocks(r)
-                TransferCells(.Cells, .Caption, .RowValues, .ColumnValues, True)
+                TransferCells(.Cells, .GrandTotal, .RowTotals, .ColumnTotals, True)
             End With
         End If
 
         If _options.ShowOdds Then
             r = r + 1
             With Ht.Blocks(r)
-                WriteRowPercentages(.Cells, .Caption, .RowValues, .ColumnValues, True)
+                WriteRowPercentages(.Cells, .GrandTotal, .RowTotals, .ColumnTotals, True)
             End With
         End If
 
         If _options.ShowOddsRatio Then
             r = r + 1
             With Ht.Blocks(r)
-                WriteColumnPercentages(.Cells, .Caption, .RowValues, .ColumnValues, True)
+                WriteColumnPercentages(.Cells, .GrandTotal, .RowTotals, .ColumnTotals, True)
             End With
         End If
 
         If _options.ShowLogOdds Then
             r = r + 1
             With Ht.Blocks(r)
-                WriteOverallPercentages(.Cells, .Caption, .RowValues, .ColumnValues, True)
+                WriteOverallPercentages(.Cells, .GrandTotal, .RowTotals, .ColumnTotals, True)
             End With
         End If
 
@@ -258,9 +258,9 @@ Partial Public NotInheritable Class Prop2Inference2014
             ReDim Ht.Footers(Ht.FooterCount)
             Select Case _options.AlternativeType
                 Case 1
-                    Ht.Footers(1) = StringTable2.GetText(1080203) & FormatHelpers.FormatValue(CStr(_options.HypothesizedValue), False) & StringTable2.GetText(1080272)
+                    Ht.Footers(1) = StringTable2.GetText(1080203) & FormatHelpers.FormatValueText(CStr(_options.HypothesizedValue), False) & StringTable2.GetText(1080272)
                 Case 2
-                    Ht.Footers(1) = StringTable2.GetText(1080203) & FormatHelpers.FormatValue(CStr(_options.HypothesizedValue), False) & StringTable2.GetText(1080321)
+                    Ht.Footers(1) = StringTable2.GetText(1080203) & FormatHelpers.FormatValueText(CStr(_options.HypothesizedValue), False) & StringTable2.GetText(1080321)
             End Select
         End If
 

@@ -9,7 +9,7 @@ Partial Public NotInheritable Class Prop2Inference2014
 	''' </summary>
 	Private Sub Evaluate()
 		' Every group starts from this same base, so StartRow does not build up from one group to
-		' the next. If GetOffsetTotal returns 3 for a group, its StartRow is 8 + 3 = 11, whatever
+		' the next. If DimLen returns 3 for a group, its StartRow is 8 + 3 = 11, whatever
 		' earlier groups got.
 		Dim baseRow As Integer = 8
 		Dim msgId As Integer
@@ -24,7 +24,7 @@ Partial Public NotInheritable Class Prop2Inference2014
 		_offsets = New Integer() {_options.Condition7, _options.Condition6, _options.Condition1, _options.Condition2, _options.Condition3, _options.Condition4, _options.Condition5, CInt(_options.Condition8), _options.Condition9, _options.Condition10}
 		' StartRow is set before any FillResult call in the group, so every message in the group
 		' sees the same value.
-		_options.StartRow = baseRow + GetOffsetTotal(_offsets)
+		_options.StartRow = baseRow + DimLen(_offsets)
 		If _options.Condition7 <> 0 Then
 			msgId = 7
 			' msgId always equals the number in the flag's name. Any nonzero value counts as set,
@@ -80,7 +80,7 @@ Partial Public NotInheritable Class Prop2Inference2014
 		' this line it no longer holds the first group's flags.
 		_options.Pending = 0
 		_offsets = New Integer() {_options.Condition11, _options.Condition12, _options.Condition13, _options.Condition14, _options.Condition15, _options.Condition16, _options.Condition17, _options.Condition18, _options.Condition19, _options.Condition20, _options.Condition21, _options.Condition22}
-		_options.StartRow = baseRow + GetOffsetTotal(_offsets)
+		_options.StartRow = baseRow + DimLen(_offsets)
 		If _options.Condition11 <> 0 Then
 			msgId = 11
 			Charting.ReportWriter3.FillResult(msgId, _options, _bootOptions, _heReport)
@@ -136,7 +136,7 @@ Partial Public NotInheritable Class Prop2Inference2014
 		_options.Pending = 0
 		' Flags 23 to 29 run as a group of seven, with the same reset, start row and print steps.
 		_offsets = New Integer() {_options.Condition23, _options.Condition24, _options.Condition25, _options.Condition26, _options.Condition27, _options.Condition28, _options.Condition29}
-		_options.StartRow = baseRow + GetOffsetTotal(_offsets)
+		_options.StartRow = baseRow + DimLen(_offsets)
 		If _options.Condition23 <> 0 Then
 			msgId = 23
 			Charting.ReportWriter3.FillResult(msgId, _options, _bootOptions, _heReport)
@@ -171,7 +171,7 @@ Partial Public NotInheritable Class Prop2Inference2014
 
 		_options.Pending = 0
 		_offsets = New Integer() {_options.Condition30, _options.Condition31, _options.Condition32, _options.Condition33, _options.Condition34, _options.Condition35, _options.Condition36}
-		_options.StartRow = baseRow + GetOffsetTotal(_offsets)
+		_options.StartRow = baseRow + DimLen(_offsets)
 		If _options.Condition30 <> 0 Then
 			msgId = 30
 			Charting.ReportWriter3.FillResult(msgId, _options, _bootOptions, _heReport)
@@ -209,7 +209,7 @@ Partial Public NotInheritable Class Prop2Inference2014
 		' Report sections come out in this order, so moving a block changes where its messages
 		' appear.
 		_offsets = New Integer() {_options.Condition147, _options.Condition148, _options.Condition149, _options.Condition150, _options.Condition151, _options.Condition152}
-		_options.StartRow = baseRow + GetOffsetTotal(_offsets)
+		_options.StartRow = baseRow + DimLen(_offsets)
 		If _options.Condition147 <> 0 Then
 			msgId = 147
 			Charting.ReportWriter3.FillResult(msgId, _options, _bootOptions, _heReport)
@@ -240,7 +240,7 @@ Partial Public NotInheritable Class Prop2Inference2014
 
 		_options.Pending = 0
 		_offsets = New Integer() {_options.Condition163, _options.Condition164, _options.Condition165, _options.Condition166, _options.Condition167, _options.Condition168}
-		_options.StartRow = baseRow + GetOffsetTotal(_offsets)
+		_options.StartRow = baseRow + DimLen(_offsets)
 		If _options.Condition163 <> 0 Then
 			msgId = 163
 			Charting.ReportWriter3.FillResult(msgId, _options, _bootOptions, _heReport)
@@ -271,7 +271,7 @@ Partial Public NotInheritable Class Prop2Inference2014
 
 		_options.Pending = 0
 		_offsets = New Integer() {_options.Condition115, _options.Condition116, _options.Condition117, _options.Condition118, _options.Condition119, _options.Condition120}
-		_options.StartRow = baseRow + GetOffsetTotal(_offsets)
+		_options.StartRow = baseRow + DimLen(_offsets)
 		If _options.Condition115 <> 0 Then
 			msgId = 115
 			Charting.ReportWriter3.FillResult(msgId, _options, _bootOptions, _heReport)
@@ -302,7 +302,7 @@ Partial Public NotInheritable Class Prop2Inference2014
 
 		_options.Pending = 0
 		_offsets = New Integer() {_options.Condition131, _options.Condition132, _options.Condition133, _options.Condition134, _options.Condition135, _options.Condition136}
-		_options.StartRow = baseRow + GetOffsetTotal(_offsets)
+		_options.StartRow = baseRow + DimLen(_offsets)
 		If _options.Condition131 <> 0 Then
 			msgId = 131
 			Charting.ReportWriter3.FillResult(msgId, _options, _bootOptions, _heReport)
@@ -334,7 +334,7 @@ Partial Public NotInheritable Class Prop2Inference2014
 		_options.Pending = 0
 		' Flags 37 to 42 follow the groups numbered above 100, not the 30 to 36 group.
 		_offsets = New Integer() {_options.Condition37, _options.Condition38, _options.Condition39, _options.Condition40, _options.Condition41, _options.Condition42}
-		_options.StartRow = baseRow + GetOffsetTotal(_offsets)
+		_options.StartRow = baseRow + DimLen(_offsets)
 		If _options.Condition37 <> 0 Then
 			msgId = 37
 			Charting.ReportWriter3.FillResult(msgId, _options, _bootOptions, _heReport)
@@ -367,7 +367,7 @@ Partial Public NotInheritable Class Prop2Inference2014
 		' In this last group Pending is not cleared afterwards, so it keeps the value this group
 		' left. _offsets also keeps this group's array once the method returns.
 		_offsets = New Integer() {_options.Condition55, _options.Condition56, _options.Condition57, _options.Condition58, _options.Condition59, _options.Condition60}
-		_options.StartRow = baseRow + GetOffsetTotal(_offsets)
+		_options.StartRow = baseRow + DimLen(_offsets)
 		If _options.Condition55 <> 0 Then
 			msgId = 55
 			Charting.ReportWriter3.FillResult(msgId, _options, _bootOptions, _heReport)

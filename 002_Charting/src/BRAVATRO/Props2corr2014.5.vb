@@ -3,7 +3,7 @@ Partial Public NotInheritable Class Props2corr2014
 
 Private Sub ConfigureTable()
 		' Defaults must be set first, because the settings below overwrite them.
-		_crossTab.MakeDefault()
+		_crossTab.CreateArrays()
 		_crossTab.RowJustification = 0
 		_crossTab.DFmt(1) = Charting.FormatHelpers.FormatString(CellGrid(457).Values(0), 0)
 		_crossTab.ShowTables = 1

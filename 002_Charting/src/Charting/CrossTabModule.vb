@@ -51,6 +51,17 @@ Module CrossTabModule
     Public TablesDisplayed As Integer
     Public TotalWithMissing As Integer
 
+    ''' <summary>
+    ''' Starts the settings of a run: the first break parameter and the first decimal format
+    ''' exist (index 1; the caller fills them), no error is set.
+    ''' </summary>
+    Public Sub CreateArrays()
+      ReDim Bp(1)
+      ReDim DFmt(1)
+      ErrorFlag = 0
+      FormError = ""
+    End Sub
+
     Function Clone() As Object Implements ICloneable.Clone
       Dim X As New CrossTab22Type
       ' Array.Clone copies one level deep. The copy gets new arrays, but reference-type elements,
