@@ -26,7 +26,7 @@ Partial Public NotInheritable Class GeoRegCode
         Next
         GRSummary.Mdl.Cat = New Charting.Statistics.MLCatType(GRSummary.NumCXVars) {}
         GRSummary.NumRows.Total = 0
-        _dataPoints = New Charting.DataPoint(_rowCount) {}
+        _dataPoints = New DataPoint(_rowCount) {}
         GRSummary.SumWeights = 0
         GRSummary.N = 0
         For I = 1 To _rowCount
@@ -223,7 +223,7 @@ Partial Public NotInheritable Class GeoRegCode
             Next
 
             K = 1
-            Charting.ModelBuilder.AddCategoricalTerms(K, GRSummary.NumNXVars, GRSummary.NumCXVars, GRSummary.YPos, _categoryTypes, GRSummary.Mdl)
+            Charting.RegressionEngine.SetupCategories(K, GRSummary.NumNXVars, GRSummary.NumCXVars, GRSummary.YPos, _categoryTypes, GRSummary.Mdl)
         End If
 
         ' This reports errors raised while adding the categorical terms.
@@ -262,7 +262,7 @@ Partial Public NotInheritable Class GeoRegCode
     ''' Fills JDX with one design column per active term. A term's value is the product of its
     ''' variables' values, for example 2 × 3 = 6 for an interaction.
     ''' </summary>
-    Private Sub ComputeDesignRows(ByRef GRSummary As GeoRegSumType, ByRef JD As Charting.DataPoint())
+    Private Sub ComputeDesignRows(ByRef GRSummary As GeoRegSumType, ByRef JD As DataPoint())
         Dim I As Integer, J As Integer, K As Integer, L As Integer, M As Integer
         Dim T As Double, X As Double
 

@@ -138,7 +138,7 @@ Partial Public NotInheritable Class GeoRegCode
 
                 temp1 = 0.0#
                 With MySection(j)
-                    temp1 = .Offset
+                    temp1 = .LnT
                     For i = 1 To MySubModel.NumActiveXs
                         temp1 = temp1 + MySubModel.Beta(i) * .X(MySubModel.IXD(i))
                     Next i
@@ -159,14 +159,14 @@ Partial Public NotInheritable Class GeoRegCode
                         TempIteration = TempIteration + 1
                         ' Weights are captured only on the first pass, packed by the count of used
                         ' rows rather than by row number.
-                        If MySubModel.Iterations = 0 Then Factor(TempIteration) = .Weight
+                        If MySubModel.Iterations = 0 Then Factor(TempIteration) = .F
 
-                        .Residual = .Y - .Predicted
+                        .Residual = .D - .Predicted
                         ' Rows with a zero prediction keep their raw residual but add nothing to
                         ' the sums, gradient, Hessian or deviance.
                         If (.Predicted > 0.0#) Then
 
-                            WSum = WSum + .Weight
+                            WSum = WSum + .F
 
                             If (SampleMean > 0.0#) Then
                                 .PearsonResidual = .Residual / SampleMean
@@ -176,19 +176,19 @@ Partial Public NotInheritable Class GeoRegCode
                             LogMean = 1.0# + Mu * .Predicted
 
                             log_Mu_plus_X = Log(LogMean)
-                            SumX = SumX + .Weight * XLogFactorialY(.Y, MuFactorial)
-                            SumXLF = SumXLF + .Weight * (.Y + MuFactorial) * log_Mu_plus_X
+                            SumX = SumX + .F * XLogFactorialY(.D, MuFactorial)
+                            SumXLF = SumXLF + .F * (.D + MuFactorial) * log_Mu_plus_X
 
-                            SumC0 = SumC0 + .Weight * .Y * (temp1 + Diff)
+                            SumC0 = SumC0 + .F * .D * (temp1 + Diff)
 
                             If (.Predicted > 0.0#) Then
-                                x_Over_Mu = .Y / .Predicted
-                                If (x_Over_Mu > 0.0#) Then SumLogMuFactorialY = SumLogMuFactorialY + .Weight * .Y * Log(x_Over_Mu)
+                                x_Over_Mu = .D / .Predicted
+                                If (x_Over_Mu > 0.0#) Then SumLogMuFactorialY = SumLogMuFactorialY + .F * .D * Log(x_Over_Mu)
                             End If
 
                             If (LogMean > 0.0#) Then
-                                x_Over_Mu = (1.0# + Mu * .Y) / LogMean
-                                If (x_Over_Mu > 0.0#) Then SumXLMuFactorial = SumXLMuFactorial + .Weight * (.Y + MuFactorial) * Log(x_Over_Mu)
+                                x_Over_Mu = (1.0# + Mu * .D) / LogMean
+                                If (x_Over_Mu > 0.0#) Then SumXLMuFactorial = SumXLMuFactorial + .F * (.D + MuFactorial) * Log(x_Over_Mu)
                             End If
 
                             For i = 0 To MySubModel.NumActiveXs
@@ -196,41 +196,41 @@ Partial Public NotInheritable Class GeoRegCode
                                 Select Case i
                                     Case 0
                                         u = 0.0#
-                                        If .Y > 0.0# Then
+                                        If .D > 0.0# Then
                                             ' Sums 1/(k + 1/alpha) for k = 0..Y-1. For example, Y
                                             ' = 3 and alpha = 0.5 give 1/2 + 1/3 + 1/4, about
                                             ' 1.083. CInt rounds a non-integer Y.
-                                            For u2 = 0 To CInt(.Y - 1)
+                                            For u2 = 0 To CInt(.D - 1)
                                                 u = u + 1.0# / (u2 + MuFactorial)
                                             Next u2
                                         End If
                                         v = log_Mu_plus_X - u
                                         WW = v * MinDisp
-                                        If Mu > 0.0# And LogMean > 0.0# Then MySubModel.Grad(0) = MySubModel.Grad(0) + .Weight * (WW + (.Y - .Predicted) / (Mu * LogMean))
+                                        If Mu > 0.0# And LogMean > 0.0# Then MySubModel.Grad(0) = MySubModel.Grad(0) + .F * (WW + (.D - .Predicted) / (Mu * LogMean))
                                         u = WW * WW + .Predicted * MinDisp / LogMean
                                         If LogMean > 0.0# Then u = u + .Predicted * MinDisp / LogMean
-                                        MySubModel.Hess(0, 0) = MySubModel.Hess(0, 0) + .Weight * u
+                                        MySubModel.Hess(0, 0) = MySubModel.Hess(0, 0) + .F * u
                                     Case Else
                                         x_Over_Mu = .X(MySubModel.IXD(i))
-                                        MySubModel.Grad(i) = MySubModel.Grad(i) + .Weight * x_Over_Mu * ((.Y - .Predicted) / LogMean)
+                                        MySubModel.Grad(i) = MySubModel.Grad(i) + .F * x_Over_Mu * ((.D - .Predicted) / LogMean)
                                         ' Only the upper triangle is accumulated, and each entry
                                         ' is mirrored, so the slope block stays symmetric.
                                         For l = i To MySubModel.NumActiveXs
                                             log_Mu_plus_X = .X(MySubModel.IXD(l))
                                             If LogMean > 0.0# Then
-                                                MySubModel.Hess(i, l) = MySubModel.Hess(i, l) + .Weight * x_Over_Mu * log_Mu_plus_X * .Predicted / LogMean
+                                                MySubModel.Hess(i, l) = MySubModel.Hess(i, l) + .F * x_Over_Mu * log_Mu_plus_X * .Predicted / LogMean
                                                 MySubModel.Hess(l, i) = MySubModel.Hess(i, l)
                                             End If
                                         Next l
                                 End Select
                             Next i
                             ' A zero count skips the Log(Y/mu) term, which would be Log(0).
-                            If .Y = 0.0# Then
+                            If .D = 0.0# Then
                                 DevI = -.Residual
                             Else
-                                DevI = .Y * Log(.Y / .Predicted) - .Residual
+                                DevI = .D * Log(.D / .Predicted) - .Residual
                             End If
-                            MyRowSum.DevP = MyRowSum.DevP + .Weight * DevI
+                            MyRowSum.DevP = MyRowSum.DevP + .F * DevI
                             ' Signed square root of twice the unit deviance. The sign follows the
                             ' raw residual.
                             .DevianceResidual = Sqrt(Abs(DevI + DevI))

@@ -1261,7 +1261,7 @@ Partial Module Statistics
         Implements ICloneable
         Public C() As Object
         Public CI() As Integer
-        Public CIS() As Double
+        Public CIS() As Integer
         Public NumC As Integer
         Public RefIndex As Integer
 
@@ -1274,7 +1274,7 @@ Partial Module Statistics
                 copy.CI = CType(CI.Clone(), Integer())
             End If
             If CIS IsNot Nothing Then
-                copy.CIS = CType(CIS.Clone(), Double())
+                copy.CIS = CType(CIS.Clone(), Integer())
             End If
             Return copy
         End Function
