@@ -44,8 +44,8 @@ Partial Public NotInheritable Class Props2corr2014
             ' Reusing the array would carry the previous row's width over. Index 0 is never used.
             _rowValues = New Object(7) {}
             _rowValues(1) = Charting.StringTable2.GetText(1088181)
-            _rowValues(2) = Charting.FormatHelpers.FormatNumber(ColumnOptions.Proportion1.Value, ColumnOptions.ProportionFormat)
-            _rowValues(3) = Charting.FormatHelpers.FormatNumber(ColumnOptions.Proportion2.Value, ColumnOptions.ProportionFormat)
+            _rowValues(2) = Charting.FormatHelpers.FormatNumber(ColumnOptions.Proportion1, ColumnOptions.ProportionFormat)
+            _rowValues(3) = Charting.FormatHelpers.FormatNumber(ColumnOptions.Proportion2, ColumnOptions.ProportionFormat)
             _rowValues(4) = Charting.FormatHelpers.FormatNumber(ColumnOptions.DifferenceInterval.Value, ColumnOptions.IntervalFormat)
             _rowValues(5) = Charting.FormatHelpers.FormatNumber(ColumnOptions.DifferenceInterval.Lower, ColumnOptions.IntervalFormat)
             _rowValues(6) = Charting.FormatHelpers.FormatNumber(ColumnOptions.DifferenceInterval.Upper, ColumnOptions.IntervalFormat)
@@ -62,8 +62,8 @@ Partial Public NotInheritable Class Props2corr2014
             _rowValues(1) = Charting.StringTable2.GetText(1088214)
             ' Both rows repeat the same two proportions. Only the interval columns differ between
             ' them.
-            _rowValues(2) = Charting.FormatHelpers.FormatNumber(ColumnOptions.Proportion1.Value, ColumnOptions.ProportionFormat)
-            _rowValues(3) = Charting.FormatHelpers.FormatNumber(ColumnOptions.Proportion2.Value, ColumnOptions.ProportionFormat)
+            _rowValues(2) = Charting.FormatHelpers.FormatNumber(ColumnOptions.Proportion1, ColumnOptions.ProportionFormat)
+            _rowValues(3) = Charting.FormatHelpers.FormatNumber(ColumnOptions.Proportion2, ColumnOptions.ProportionFormat)
             _rowValues(4) = Charting.FormatHelpers.FormatNumber(ColumnOptions.RatioInterval.Value, ColumnOptions.IntervalFormat)
             _rowValues(5) = Charting.FormatHelpers.FormatNumber(ColumnOptions.RatioInterval.Lower, ColumnOptions.IntervalFormat)
             _rowValues(6) = Charting.FormatHelpers.FormatNumber(ColumnOptions.RatioInterval.Upper, ColumnOptions.IntervalFormat)

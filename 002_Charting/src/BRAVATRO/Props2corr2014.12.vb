@@ -50,8 +50,8 @@ Public Partial NotInheritable Class Props2corr2014
             _rowValues(1) = Charting.StringTable2.GetText(1088377)
             ' Both proportions are the same in every row. Only the interval columns differ between
             ' methods.
-            _rowValues(2) = Charting.FormatHelpers.FormatNumber(ColumnOptions.Proportion1.Value, ColumnOptions.NumberFormat)
-            _rowValues(3) = Charting.FormatHelpers.FormatNumber(ColumnOptions.Proportion2.Value, ColumnOptions.NumberFormat)
+            _rowValues(2) = Charting.FormatHelpers.FormatNumber(ColumnOptions.Proportion1, ColumnOptions.NumberFormat)
+            _rowValues(3) = Charting.FormatHelpers.FormatNumber(ColumnOptions.Proportion2, ColumnOptions.NumberFormat)
             _rowValues(4) = Charting.FormatHelpers.FormatNumber(ColumnOptions.FirstInterval.Value, ColumnOptions.NumberFormat)
             _rowValues(5) = Charting.FormatHelpers.FormatNumber(ColumnOptions.FirstInterval.Lower, ColumnOptions.NumberFormat)
             _rowValues(6) = Charting.FormatHelpers.FormatNumber(ColumnOptions.FirstInterval.Upper, ColumnOptions.NumberFormat)
@@ -67,8 +67,8 @@ Public Partial NotInheritable Class Props2corr2014
 
             _rowValues = New Object(7) {}
             _rowValues(1) = Charting.StringTable2.GetText(572474)
-            _rowValues(2) = Charting.FormatHelpers.FormatNumber(ColumnOptions.Proportion1.Value, ColumnOptions.NumberFormat)
-            _rowValues(3) = Charting.FormatHelpers.FormatNumber(ColumnOptions.Proportion2.Value, ColumnOptions.NumberFormat)
+            _rowValues(2) = Charting.FormatHelpers.FormatNumber(ColumnOptions.Proportion1, ColumnOptions.NumberFormat)
+            _rowValues(3) = Charting.FormatHelpers.FormatNumber(ColumnOptions.Proportion2, ColumnOptions.NumberFormat)
             _rowValues(4) = Charting.FormatHelpers.FormatNumber(ColumnOptions.SecondInterval.Value, ColumnOptions.NumberFormat)
             _rowValues(5) = Charting.FormatHelpers.FormatNumber(ColumnOptions.SecondInterval.Lower, ColumnOptions.NumberFormat)
             _rowValues(6) = Charting.FormatHelpers.FormatNumber(ColumnOptions.SecondInterval.Upper, ColumnOptions.NumberFormat)
@@ -82,8 +82,8 @@ Public Partial NotInheritable Class Props2corr2014
 
             _rowValues = New Object(7) {}
             _rowValues(1) = Charting.StringTable2.GetText(668072)
-            _rowValues(2) = Charting.FormatHelpers.FormatNumber(ColumnOptions.Proportion1.Value, ColumnOptions.NumberFormat)
-            _rowValues(3) = Charting.FormatHelpers.FormatNumber(ColumnOptions.Proportion2.Value, ColumnOptions.NumberFormat)
+            _rowValues(2) = Charting.FormatHelpers.FormatNumber(ColumnOptions.Proportion1, ColumnOptions.NumberFormat)
+            _rowValues(3) = Charting.FormatHelpers.FormatNumber(ColumnOptions.Proportion2, ColumnOptions.NumberFormat)
             _rowValues(4) = Charting.FormatHelpers.FormatNumber(ColumnOptions.ThirdInterval.Value, ColumnOptions.NumberFormat)
             _rowValues(5) = Charting.FormatHelpers.FormatNumber(ColumnOptions.ThirdInterval.Lower, ColumnOptions.NumberFormat)
             _rowValues(6) = Charting.FormatHelpers.FormatNumber(ColumnOptions.ThirdInterval.Upper, ColumnOptions.NumberFormat)
@@ -97,8 +97,8 @@ Public Partial NotInheritable Class Props2corr2014
 
             _rowValues = New Object(7) {}
             _rowValues(1) = Charting.StringTable2.GetText(1088408)
-            _rowValues(2) = Charting.FormatHelpers.FormatNumber(ColumnOptions.Proportion1.Value, ColumnOptions.NumberFormat)
-            _rowValues(3) = Charting.FormatHelpers.FormatNumber(ColumnOptions.Proportion2.Value, ColumnOptions.NumberFormat)
+            _rowValues(2) = Charting.FormatHelpers.FormatNumber(ColumnOptions.Proportion1, ColumnOptions.NumberFormat)
+            _rowValues(3) = Charting.FormatHelpers.FormatNumber(ColumnOptions.Proportion2, ColumnOptions.NumberFormat)
             _rowValues(4) = Charting.FormatHelpers.FormatNumber(ColumnOptions.FourthInterval.Value, ColumnOptions.NumberFormat)
             _rowValues(5) = Charting.FormatHelpers.FormatNumber(ColumnOptions.FourthInterval.Lower, ColumnOptions.NumberFormat)
             _rowValues(6) = Charting.FormatHelpers.FormatNumber(ColumnOptions.FourthInterval.Upper, ColumnOptions.NumberFormat)

@@ -168,13 +168,13 @@ Partial Public NotInheritable Class Props2corr2014
 
         Select Case Rtype
             Case 0
-                CopyResultsToGrid(table.Blocks(1).Cells, table.Blocks(1).Label, table.Blocks(1).RowHeadings, table.Blocks(1).ColumnHeadings, True)
+                CopyResultsToGrid(table.Blocks(1).Cells, table.Blocks(1).GrandTotal, table.Blocks(1).RowTotals, table.Blocks(1).ColumnTotals, True)
             Case 1
-                FillSummedPercentages(table.Blocks(1).Cells, table.Blocks(1).Label, table.Blocks(1).RowHeadings, table.Blocks(1).ColumnHeadings, True)
+                FillSummedPercentages(table.Blocks(1).Cells, table.Blocks(1).GrandTotal, table.Blocks(1).RowTotals, table.Blocks(1).ColumnTotals, True)
             Case 2
-                FillCrossPercentages(table.Blocks(1).Cells, table.Blocks(1).Label, table.Blocks(1).RowHeadings, table.Blocks(1).ColumnHeadings, True)
+                FillCrossPercentages(table.Blocks(1).Cells, table.Blocks(1).GrandTotal, table.Blocks(1).RowTotals, table.Blocks(1).ColumnTotals, True)
             Case 3
-                FillPercentages(table.Blocks(1).Cells, table.Blocks(1).Label, table.Blocks(1).RowHeadings, table.Blocks(1).ColumnHeadings, True)
+                FillPercentages(table.Blocks(1).Cells, table.Blocks(1).GrandTotal, table.Blocks(1).RowTotals, table.Blocks(1).ColumnTotals, True)
         End Select
 
         ' This is a fresh table, so ReDim without Preserve discards nothing.

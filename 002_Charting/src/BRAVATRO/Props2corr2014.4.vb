@@ -43,23 +43,23 @@ Partial Public NotInheritable Class Props2corr2014
         i = 0
         If Totals.PearsonLine <> 0 Then
             i = i + 1
-            Call CopyResultsToGrid(Q.Blocks(i).Cells, Q.Blocks(i).Label, _
-                 Q.Blocks(i).RowItems, Q.Blocks(i).ColumnItems, True)
+            Call CopyResultsToGrid(Q.Blocks(i).Cells, Q.Blocks(i).GrandTotal, _
+                 Q.Blocks(i).RowTotals, Q.Blocks(i).ColumnTotals, True)
         End If
         If Totals.ParametricCI <> 0 Then
             i = i + 1
-            Call FillSummedPercentages(Q.Blocks(i).Cells, Q.Blocks(i).Label, _
-                 Q.Blocks(i).RowItems, Q.Blocks(i).ColumnItems, True)
+            Call FillSummedPercentages(Q.Blocks(i).Cells, Q.Blocks(i).GrandTotal, _
+                 Q.Blocks(i).RowTotals, Q.Blocks(i).ColumnTotals, True)
         End If
         If Totals.NonParametricLine <> 0 Then
             i = i + 1
-            Call FillCrossPercentages(Q.Blocks(i).Cells, Q.Blocks(i).Label, _
-                 Q.Blocks(i).RowItems, Q.Blocks(i).ColumnItems, True)
+            Call FillCrossPercentages(Q.Blocks(i).Cells, Q.Blocks(i).GrandTotal, _
+                 Q.Blocks(i).RowTotals, Q.Blocks(i).ColumnTotals, True)
         End If
         If Totals.NonParametricCI <> 0 Then
             i = i + 1
-            Call FillPercentages(Q.Blocks(i).Cells, Q.Blocks(i).Label, _
-                 Q.Blocks(i).RowItems, Q.Blocks(i).ColumnItems, True)
+            Call FillPercentages(Q.Blocks(i).Cells, Q.Blocks(i).GrandTotal, _
+                 Q.Blocks(i).RowTotals, Q.Blocks(i).ColumnTotals, True)
         End If
 
         i = 0

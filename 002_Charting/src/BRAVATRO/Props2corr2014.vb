@@ -55,61 +55,61 @@ Partial Public NotInheritable Class Props2corr2014
 		Totals.InputValues.Threshold = System.Math.Abs(Charting.MathHelper.ReadDouble(CellGrid(44).Values(0)))
 
 		With Totals
-			.VarianceFormat = Charting.FormatHelpers.FormatValue(CellGrid(457).Values(0), FormatMode)
+			.VarianceFormat = Charting.FormatHelpers.GetNumberFormat(CellGrid(457).Values(0), FormatMode)
 		End With
 
 		With Totals
-			.CovarianceFormat = Charting.FormatHelpers.FormatValue(CellGrid(456).Values(0), FormatMode)
+			.CovarianceFormat = Charting.FormatHelpers.GetNumberFormat(CellGrid(456).Values(0), FormatMode)
 		End With
 
 		With Totals
-			.LabelFormat = Charting.FormatHelpers.FormatValue(CellGrid(20).Values(0), FormatMode)
+			.LabelFormat = Charting.FormatHelpers.GetNumberFormat(CellGrid(20).Values(0), FormatMode)
 		End With
 
 		With Totals
-			.CountFormat = Charting.FormatHelpers.FormatValue(CellGrid(7).Values(0), FormatMode)
+			.CountFormat = Charting.FormatHelpers.GetNumberFormat(CellGrid(7).Values(0), FormatMode)
 		End With
 
 		With Totals
-			.MeanFormat = Charting.FormatHelpers.FormatValue(CellGrid(19).Values(0), FormatMode)
+			.MeanFormat = Charting.FormatHelpers.GetNumberFormat(CellGrid(19).Values(0), FormatMode)
 		End With
 
 		With Totals
-			.DeviationFormat = Charting.FormatHelpers.FormatValue(CellGrid(20).Values(0), FormatMode)
+			.DeviationFormat = Charting.FormatHelpers.GetNumberFormat(CellGrid(20).Values(0), FormatMode)
 		End With
 
 		With Totals
-			.ConstantFormat = Charting.FormatHelpers.FormatValue(CellGrid(15).Values(0), FormatMode)
+			.ConstantFormat = Charting.FormatHelpers.GetNumberFormat(CellGrid(15).Values(0), FormatMode)
 		End With
 
 		' ColumnOptions reuses the format cells read for Totals above, so a changed cell index
 		' must be changed in both places. Only ColumnOptions gets the detail and summary formats.
 		With ColumnOptions
-			.VarianceFormat = Charting.FormatHelpers.FormatValue(CellGrid(457).Values(0), FormatMode)
+			.VarianceFormat = Charting.FormatHelpers.GetNumberFormat(CellGrid(457).Values(0), FormatMode)
 		End With
 
 		With ColumnOptions
-			.ConstantFormat = Charting.FormatHelpers.FormatValue(CellGrid(15).Values(0), FormatMode)
+			.ConstantFormat = Charting.FormatHelpers.GetNumberFormat(CellGrid(15).Values(0), FormatMode)
 		End With
 
 		With ColumnOptions
-			.CountFormat = Charting.FormatHelpers.FormatValue(CellGrid(7).Values(0), FormatMode)
+			.CountFormat = Charting.FormatHelpers.GetNumberFormat(CellGrid(7).Values(0), FormatMode)
 		End With
 
 		With ColumnOptions
-			.MeanFormat = Charting.FormatHelpers.FormatValue(CellGrid(19).Values(0), FormatMode)
+			.MeanFormat = Charting.FormatHelpers.GetNumberFormat(CellGrid(19).Values(0), FormatMode)
 		End With
 
 		With ColumnOptions
-			.LabelFormat = Charting.FormatHelpers.FormatValue(CellGrid(20).Values(0), FormatMode)
+			.LabelFormat = Charting.FormatHelpers.GetNumberFormat(CellGrid(20).Values(0), FormatMode)
 		End With
 
 		With ColumnOptions
-			.DetailFormat = Charting.FormatHelpers.FormatValue(CellGrid(508).Values(0), FormatMode)
+			.DetailFormat = Charting.FormatHelpers.GetNumberFormat(CellGrid(508).Values(0), FormatMode)
 		End With
 
 		With ColumnOptions
-			.SummaryFormat = Charting.FormatHelpers.FormatValue(CellGrid(509).Values(0), FormatMode)
+			.SummaryFormat = Charting.FormatHelpers.GetNumberFormat(CellGrid(509).Values(0), FormatMode)
 		End With
 
 	End Sub
