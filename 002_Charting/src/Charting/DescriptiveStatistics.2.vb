@@ -84,12 +84,12 @@ Partial Friend NotInheritable Class DescriptiveStatistics
 		MomentsCalculator.ComputeMomentTest(MeanState.N, BufferC, DiffValues, MomentTest)
 
 		'Run the bootstrap analysis if it is active.
-		If GroupInfos(0).Options.Active <> 0 Then
-			GroupInfos(0).MeanStateA = MeanState
+		If GroupInfos(0).Bootstrap.Active <> 0 Then
+			GroupInfos(0).Descriptive_1 = MeanState
             ' The bootstrap gets its own copy of the sorted values, 1-based like Samples.
-            ReDim GroupInfos(0).SortedValues(GroupInfos(0).MeanStateA.N)
-            For CopyIndex = 1 To GroupInfos(0).MeanStateA.N
-                GroupInfos(0).SortedValues(CopyIndex) = Samples(CopyIndex)
+            ReDim GroupInfos(0).Observations1(GroupInfos(0).Descriptive_1.N)
+            For CopyIndex = 1 To GroupInfos(0).Descriptive_1.N
+                GroupInfos(0).Observations1(CopyIndex) = Samples(CopyIndex)
             Next CopyIndex
 
             Call BootstrapLimits.RunBootstrapAnalysisLegacy(GroupInfos(0), Panel)

@@ -83,7 +83,7 @@ Partial Module Network
         Public Observations2() As Double
         Public Sample1 As SampleSummary
         Public Sample2 As SampleSummary
-        Public Descriptive_1 As SampleSummary
+        Public Descriptive_1 As TestResultTypes.MeanType
         Public Bootstrap As BootType
     End Structure
 
