@@ -105,8 +105,8 @@ Partial Friend NotInheritable Class DataAnalyzer
 
                 TransformValues()
 
-                ColumnLimit = _records(CurrentRow).Cluster
-                PageIndex = _records(CurrentRow).NextCluster
+                ColumnLimit = _records(CurrentRow).PrimaryCluster
+                PageIndex = _records(CurrentRow).SecondaryCluster
 
                 ' A cluster of size 1 is never emptied.
                 If RowOrder(ColumnLimit) <> 1 Then
@@ -200,8 +200,8 @@ Partial Friend NotInheritable Class DataAnalyzer
                             ResidualValues(PageIndex) = Offset / (Offset + 1)
 
                             ' The old cluster becomes the runner-up for this case.
-                            _records(CurrentRow).Cluster = PageIndex
-                            _records(CurrentRow).NextCluster = ColumnLimit
+                            _records(CurrentRow).PrimaryCluster = PageIndex
+                            _records(CurrentRow).SecondaryCluster = ColumnLimit
 
                         End If
                     End If

@@ -22,8 +22,8 @@ Partial Friend NotInheritable Class DataAnalyzer
             End If
             Me.ItemCount += 1
             Me.TransformValues()
-            Me.ColumnLimit = Me._records(Me.CurrentRow).Cluster1
-            Me.PageIndex = Me._records(Me.CurrentRow).Cluster2
+            Me.ColumnLimit = Me._records(Me.CurrentRow).PrimaryCluster
+            Me.PageIndex = Me._records(Me.CurrentRow).SecondaryCluster
             Me.ClassCount = Me.PageIndex
             ' A cluster with a single member cannot give it up, so such rows are skipped.
             If Me.RowOrder(Me.ColumnLimit) <> 1 Then
@@ -89,7 +89,7 @@ Partial Friend NotInheritable Class DataAnalyzer
                 If Me.Statistic < Me._records(Me.CurrentRow).Distance Then
                     Me.SplitSegment()
                 Else
-                    Me._records(Me.CurrentRow).Cluster2 = Me.PageIndex
+                    Me._records(Me.CurrentRow).SecondaryCluster = Me.PageIndex
                 End If
             End If
             ' ItemCount counts rows since the last move. A full pass with no move means the
@@ -133,8 +133,8 @@ Partial Friend NotInheritable Class DataAnalyzer
         Me.WeightValues(Me.PageIndex) = Me.Offset / Me.MaxOffset
         Me.ResidualValues(Me.PageIndex) = Me.Offset / (Me.Offset + 1.0#)
         ' The old cluster becomes the row's second-best choice.
-        Me._records(Me.CurrentRow).Cluster1 = Me.PageIndex
-        Me._records(Me.CurrentRow).Cluster2 = Me.ColumnLimit
+        Me._records(Me.CurrentRow).PrimaryCluster = Me.PageIndex
+        Me._records(Me.CurrentRow).SecondaryCluster = Me.ColumnLimit
     End Sub
     Private Sub InitializeMatrix()
 
@@ -144,7 +144,7 @@ Partial Friend NotInheritable Class DataAnalyzer
                 AppHelpers.Tick()
                 RichTextHelper.AppendNote(Me._panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(Me.CurrentRow) & StringTable2.GetText(975255) & CStr(Me.SkippedCount) & StringTable2.GetText(975266) & CStr(Me.ProcessedCount))
             End If
-            Me._records(Me.CurrentRow).Cluster1 = Me._records(Me.CurrentRow).InitialCluster
+            Me._records(Me.CurrentRow).PrimaryCluster = Me._records(Me.CurrentRow).SavedGroup
         Next
         AppHelpers.Tick()
         ' ReDim clears the array, so the centres are copied again from ResultMatrix. Index 0 stays

@@ -16,9 +16,9 @@ Namespace Charting
                 End If
 
                 ' This restores the grouping kept by CommitSlot before counting starts.
-                _records(CurrentRow).Group = _records(CurrentRow).SavedGroup
+                _records(CurrentRow).PrimaryCluster = _records(CurrentRow).SavedGroup
             Next CurrentRow
-            ' ReDim zeroes the tables on each call. Each record's Group must not exceed
+            ' ReDim zeroes the tables on each call. Each record's PrimaryCluster must not exceed
             ' InputPosition.
             ReDim Contingency(InputPosition, VariableTotal)
             ReDim CovarianceMatrix(InputPosition, VariableTotal)
@@ -29,8 +29,8 @@ Namespace Charting
                     RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow))
                 End If
 
-                DecimalPlaces = _records(CurrentRow).Group
-                Call ExportHelpers.ApplyRowValues(_records(CurrentRow).Row, VariableTotal, ValueItems, DataRows, RecordFlag)
+                DecimalPlaces = _records(CurrentRow).PrimaryCluster
+                Call ExportHelpers.ApplyRowValues(_records(CurrentRow).CurrentRow, VariableTotal, ValueItems, DataRows, RecordFlag)
                 For _innerIndex = 1 To VariableTotal
                     Bias = CDbl(DataRows(ValueItems(_innerIndex).VarNo))
                     ' Values equal to -1.7E+308 are skipped entirely: they add nothing to counts,
@@ -64,8 +64,8 @@ Namespace Charting
                     AppHelpers.Tick()
                     RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow))
                 End If
-                DecimalPlaces = _records(CurrentRow).Group
-                Call ExportHelpers.ApplyRowValues(_records(CurrentRow).Row, VariableTotal, ValueItems, DataRows, RecordFlag)
+                DecimalPlaces = _records(CurrentRow).PrimaryCluster
+                Call ExportHelpers.ApplyRowValues(_records(CurrentRow).CurrentRow, VariableTotal, ValueItems, DataRows, RecordFlag)
                 For _innerIndex = 1 To VariableTotal
                     Bias = CDbl(DataRows(ValueItems(_innerIndex).VarNo))
                     If Bias = -1.7E+308 Then
@@ -95,7 +95,7 @@ Namespace Charting
                         AppHelpers.Tick()
                         RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow))
                     End If
-                    _records(CurrentRow).SavedGroup = _records(CurrentRow).Group
+                    _records(CurrentRow).SavedGroup = _records(CurrentRow).PrimaryCluster
                 Next CurrentRow
                 AppHelpers.Tick()
                 For _innerIndex = 1 To VariableTotal

@@ -96,7 +96,7 @@ Namespace Charting
         End Sub
 
         Private Sub TransformValues()
-            ExportHelpers.ApplyRowValues(_records(CurrentRow).obsIndex, VariableTotal, ValueItems, DataRows, RecordFlag)
+            ExportHelpers.ApplyRowValues(_records(CurrentRow).CurrentRow, VariableTotal, ValueItems, DataRows, RecordFlag)
             For SelectedIndex = 1 To VariableTotal
                 Baseline = CDbl(DataRows(ValueItems(SelectedIndex).VarNo))
                 ' -1.7E+308 marks a missing value and is passed through unchanged instead of being
@@ -223,11 +223,11 @@ Namespace Charting
                 ' A row is skipped when its record is flagged or when loading its values sets
                 ' RecordFlag.
                 If _records(PositiveCount).RecordFlag = 0 Then
-                    ExportHelpers.ApplyRowValues(_records(PositiveCount).obsIndex, 2, SortedItems, DataRows, RecordFlag)
+                    ExportHelpers.ApplyRowValues(_records(PositiveCount).CurrentRow, 2, SortedItems, DataRows, RecordFlag)
                     If RecordFlag = 0 Then
                         NegativeCount += 1
                         With Plot(NegativeCount)
-                            .Text = Format(_records(PositiveCount).obsIndex, "")
+                            .Text = Format(_records(PositiveCount).CurrentRow, "")
                             If Dimension = 1 Then
                                 If ObservedRows = 1 Then
                                     .Text = .Text & StringTable2.GetText(50052) & _records(PositiveCount).Label
@@ -241,7 +241,7 @@ Namespace Charting
                             .F = 1
                             .X = CDbl(DataRows(ValueItems(Cutoff).VarNo))
                             .Y = CDbl(DataRows(ValueItems(SkipCount).VarNo))
-                            .Group = _records(PositiveCount).Group
+                            .Group = _records(PositiveCount).PrimaryCluster
                         End With
                     End If
                 End If

@@ -145,10 +145,10 @@ Namespace Charting
                 End If
 
                 ' Section 4 lists only records of group Rows, packed into consecutive table rows.
-                If _records(StepIndex).GroupId = Rows Then
+                If _records(StepIndex).PrimaryCluster = Rows Then
                     TargetCount = TargetCount + 1
                     CurrentLabel = _records(StepIndex).Label
-                    If LabelIndex > 0 Then CurrentLabel = Format(_records(StepIndex).ObsIndex, "") + StringTable2.GetText(50052) + CurrentLabel
+                    If LabelIndex > 0 Then CurrentLabel = Format(_records(StepIndex).CurrentRow, "") + StringTable2.GetText(50052) + CurrentLabel
 
                     CurrentRow = StepIndex
 
@@ -157,7 +157,7 @@ Namespace Charting
                     CellValues(TargetCount + 1, 0) = CurrentLabel
                     For TotalColumns = 1 To Seed
                         If TotalColumns = 1 Then
-                            CellValues(TargetCount + 1, TotalColumns + 1 - 1) = _records(StepIndex).GroupId
+                            CellValues(TargetCount + 1, TotalColumns + 1 - 1) = _records(StepIndex).PrimaryCluster
                         Else
                             ' Column 2 maps to index 1. ComputeStandardError leaves its result in
                             ' MeanSquare, which is read right after the call.
@@ -192,14 +192,14 @@ Namespace Charting
 
             Select Case SectionStart
                 Case 1, 2
-                    ' ResidualRanks(g) counts the records whose GroupId is g, for g from 1 to
+                    ' ResidualRanks(g) counts the records whose PrimaryCluster is g, for g from 1 to
                     ' InputPosition. It fills the counts row.
                     ReDim ResidualRanks(InputPosition)
                     ' Rows is a class field, so this loop leaves it at InputPosition + 1. Section
                     ' 4 reads Rows as the group to list.
                     For Rows = 1 To InputPosition
                         For StepIndex = 1 To _recordCount
-                            If _records(StepIndex).GroupId = Rows Then
+                            If _records(StepIndex).PrimaryCluster = Rows Then
                                 ResidualRanks(Rows) += 1
                             End If
                         Next
@@ -226,7 +226,7 @@ Namespace Charting
                         End If
                     Case 3
                         CurrentLabel = _records(StepIndex).Label
-                        If LabelIndex > 0 Then CurrentLabel = Format(_records(StepIndex).ObsIndex, "") + StringTable2.GetText(50052) + CurrentLabel
+                        If LabelIndex > 0 Then CurrentLabel = Format(_records(StepIndex).CurrentRow, "") + StringTable2.GetText(50052) + CurrentLabel
                         CurrentRow = StepIndex
                         TransformValues()
                 End Select
@@ -248,7 +248,7 @@ Namespace Charting
                             End If
                         Case 3
                             If TotalColumns = 1 Then
-                                CellValues(StepIndex + 1, TotalColumns + 1 - 1) = _records(StepIndex).GroupId
+                                CellValues(StepIndex + 1, TotalColumns + 1 - 1) = _records(StepIndex).PrimaryCluster
                             Else
                                 RowLimit = TotalColumns - 1
                                 ComputeStandardError()

@@ -173,7 +173,7 @@ Partial Friend NotInheritable Class DataAnalyzer
                 AppHelpers.Tick()
                 RichTextHelper.AppendNote(_panel.RichTextBox_Notes, ResourceStrings.GetString(268331) & CStr(PositiveCount))
             End If
-            ExportHelpers.EncodeCells(_records(PositiveCount).CellCount, 1, 1, _records(PositiveCount).CurrentRow, FieldWidths, PairCounts)
+            ExportHelpers.StoreResultValue(_records(PositiveCount).PrimaryCluster, 1, 1, _records(PositiveCount).CurrentRow, FieldWidths, PairCounts)
         Next
 
     End Sub

@@ -57,13 +57,13 @@ Partial Friend NotInheritable Class ReportBuilder15
         ' all of them.
         ReDim ScatPlotData(0 To InVars.NumRows)
         For _clusterId = 1 To _dataCount 'Row variable
-            _delta = _clusters(_clusterId).ClusterId 'horizontal coordinate
+            _delta = _clusters(_clusterId).ComponentCount 'horizontal coordinate
             For _loopIndex = 1 To _dataCount
                 _status = _status + 1
                 With ScatPlotData(_status)
                     .X = _delta
                     .Group = _loopIndex
-                    .Y = _clusters(_clusterId).Means(_loopIndex)
+                    .Y = _clusters(_clusterId).StandardizedBetas(_loopIndex)
                     ' Every point gets unit weight and frequency, so none is scaled.
                     .W = 1.0#
                     .F = 1.0#
@@ -130,13 +130,13 @@ Partial Friend NotInheritable Class ReportBuilder15
         ' of the mean.
         ReDim ScatPlotData(0 To InVars.NumRows)
         For _clusterId = 1 To _dataCount 'Row variable
-            _delta = _clusters(_clusterId).ClusterId 'horizontal coordinate
+            _delta = _clusters(_clusterId).ComponentCount 'horizontal coordinate
             For _loopIndex = 1 To _dataCount
                 _status = _status + 1
                 With ScatPlotData(_status)
                     .X = _delta
                     .Group = _loopIndex
-                    .Y = _clusters(_clusterId).StdDevs(_loopIndex)
+                    .Y = _clusters(_clusterId).VarianceFactors(_loopIndex)
                     .W = 1.0#
                     .F = 1.0#
                     .Text = ""

@@ -142,8 +142,8 @@ Partial Friend NotInheritable Class ReportBuilder15
                     _residuals(_order) = _centers(_clusterId)
                 End If
                 If _sector = -1 Then
-                    ExportHelpers.StoreValue(_ratio, 1, _right, _sampleSize, _counts, _table)
-                    ExportHelpers.StoreValue(_centers(_clusterId), 2, _right, _sampleSize, _counts, _table)
+                    ExportHelpers.StoreResultValue(_ratio, 1, _right, _sampleSize, _counts, _table)
+                    ExportHelpers.StoreResultValue(_centers(_clusterId), 2, _right, _sampleSize, _counts, _table)
                 End If
             End If
         Next _clusterId

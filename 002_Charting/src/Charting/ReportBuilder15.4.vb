@@ -154,7 +154,7 @@ Partial Friend NotInheritable Class ReportBuilder15
         For _rowIndex = 1 To _dataCount
             For _loopIndex = 1 To _dataCount
                 ' Needs at least _dataCount clusters, each with at least _dataCount values.
-                _covariance(_rowIndex, _loopIndex) = _clusters(_rowIndex).Values(_loopIndex)
+                _covariance(_rowIndex, _loopIndex) = _clusters(_rowIndex).StandardizedBetas(_loopIndex)
             Next _loopIndex
         Next _rowIndex
         MatrixPrinter.PrintMatrixTable(0, _matPrint, _covariance, _codes, _variableNames, _rowLabels, _elementKind)

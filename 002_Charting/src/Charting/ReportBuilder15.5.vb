@@ -47,7 +47,7 @@ Partial Friend NotInheritable Class ReportBuilder15
         ReDim _covariance(_dataCount, _dataCount)
         For _rowIndex = 1 To _dataCount
             For _loopIndex = 1 To _dataCount
-                _covariance(_rowIndex, _loopIndex) = _clusters(_rowIndex).Coef(_loopIndex)
+                _covariance(_rowIndex, _loopIndex) = _clusters(_rowIndex).VarianceFactors(_loopIndex)
             Next _loopIndex
         Next _rowIndex
         Dim NumStyle As Integer
@@ -60,8 +60,8 @@ Partial Friend NotInheritable Class ReportBuilder15
     End Sub
 
     ''' <summary>
-    ''' Prints one row per cluster with five summary columns: Ptr, PsihS, sum of squares of CoefVar,
-    ''' mean of Coef and maximum of Coef.
+    ''' Prints one row per cluster with five summary columns: RSquared, RootMse, sum of squares of StandardizedBetas,
+    ''' mean of VarianceFactors and maximum of VarianceFactors.
     ''' </summary>
     Private Sub BuildShortReport()
         Dim WorksheetCode As Integer
@@ -108,25 +108,25 @@ Partial Friend NotInheritable Class ReportBuilder15
         ReDim _covariance(_dataCount, _formatColumnCount)
         For _rowIndex = 1 To _dataCount
             With _clusters(_rowIndex)
-                _covariance(_rowIndex, 1) = .Ptr
-                _covariance(_rowIndex, 2) = .PsihS
+                _covariance(_rowIndex, 1) = .RSquared
+                _covariance(_rowIndex, 2) = .RootMse
                 _rowSumSquares = 0.0
-                ' Seeding the maximum with the first coefficient rather than zero keeps it right
-                ' when every coefficient is negative.
-                _rowMax = .Coef(1)
+                ' Seeding the maximum with the first factor rather than zero keeps it right
+                ' when every factor is negative.
+                _rowMax = .VarianceFactors(1)
                 _offset = 0.0
                 For _loopIndex = 1 To _dataCount
-                    Scale = .Coef(_loopIndex)
+                    Scale = .VarianceFactors(_loopIndex)
                     _offset += Scale
                     If _rowMax < Scale Then
                         _rowMax = Scale
                     End If
-                    ' This squares CoefVar, not Coef, so column 3 comes from a different series
-                    ' than the mean and maximum. For example, CoefVar 1, 2, 2 gives 9.
-                    _rowSumSquares += System.Math.Pow(.CoefVar(_loopIndex), 2.0#)
+                    ' This squares StandardizedBetas, not VarianceFactors, so column 3 comes from a different series
+                    ' than the mean and maximum. For example, betas 1, 2, 2 give 9.
+                    _rowSumSquares += System.Math.Pow(.StandardizedBetas(_loopIndex), 2.0#)
                 Next _loopIndex
                 _covariance(_rowIndex, 3) = _rowSumSquares
-                ' For example, Coef 2, 5, 3 gives a mean of 10 / 3 = 3.33 and a maximum of 5.
+                ' For example, factors 2, 5, 3 give a mean of 10 / 3 = 3.33 and a maximum of 5.
                 _covariance(_rowIndex, 4) = _offset / _dataCount
                 _covariance(_rowIndex, 5) = _rowMax
             End With

@@ -4,7 +4,7 @@ Partial Friend NotInheritable Class ReportBuilder15
 
     ''' <summary>
     ''' Prints the comparison table, one row per index from 0 through _dataCount inclusive, so each
-    ''' Coefficients, StandardErrors, TestValues and _rowLabels array must hold at least _dataCount
+    ''' Coefficients, StandardizedBetas, StdErrors and _rowLabels array must hold at least _dataCount
     ''' + 1 entries.
     ''' </summary>
     Private Sub RenderSummaryPage()
@@ -36,10 +36,10 @@ Partial Friend NotInheritable Class ReportBuilder15
             Me._rowValues(2) = Me._clusters(Me._dataCount).Coefficients(Me._loopIndex)
 
             If Me._loopIndex > 0 Then
-                Me._rowValues(3) = FormatHelpers.FormatNumber(Me._clusters(Me._current).StandardErrors(Me._loopIndex), Me._formats(1))
-                Me._rowValues(4) = FormatHelpers.FormatNumber(Me._clusters(0).StandardErrors(Me._loopIndex), Me._formats(1))
-                Me._rowValues(5) = Me._clusters(Me._current).TestValues(Me._loopIndex)
-                Me._rowValues(6) = Me._clusters(Me._dataCount).TestValues(Me._loopIndex)
+                Me._rowValues(3) = FormatHelpers.FormatNumber(Me._clusters(Me._current).StandardizedBetas(Me._loopIndex), Me._formats(1))
+                Me._rowValues(4) = FormatHelpers.FormatNumber(Me._clusters(0).StandardizedBetas(Me._loopIndex), Me._formats(1))
+                Me._rowValues(5) = Me._clusters(Me._current).StdErrors(Me._loopIndex)
+                Me._rowValues(6) = Me._clusters(Me._dataCount).StdErrors(Me._loopIndex)
             End If
             ReportPrinter.WriteCell(Me._rowLabels(Me._loopIndex), 0, Me._rowValues(1), Me._alignment, Me._rowValues(2), Me._alignment, Me._rowValues(3), Me._alignment, Me._rowValues(4), Me._alignment, Me._rowValues(5), Me._alignment, Me._rowValues(6), Me._alignment, Me._elementKind)
             ' A page ends after MaxCount rows or at the last row. The fit-statistic rows are
@@ -96,9 +96,9 @@ Partial Friend NotInheritable Class ReportBuilder15
             Me._rowValues = New Object(6) {}
             Me._rowValues(1) = Me._clusters(Me._current).Coefficients(Me._loopIndex)
             If Me._loopIndex > 0 Then
-                Me._rowValues(2) = Me._clusters(Me._current).TestValues(Me._loopIndex)
-                Me._rowValues(3) = FormatHelpers.FormatNumber(Me._clusters(Me._current).StandardErrors(Me._loopIndex), Me._formats(1))
-                Me._rowValues(4) = FormatHelpers.FormatNumber(Me._clusters(Me._current).ProbLevels(Me._loopIndex), Me._formats(5))
+                Me._rowValues(2) = Me._clusters(Me._current).StdErrors(Me._loopIndex)
+                Me._rowValues(3) = FormatHelpers.FormatNumber(Me._clusters(Me._current).StandardizedBetas(Me._loopIndex), Me._formats(1))
+                Me._rowValues(4) = FormatHelpers.FormatNumber(Me._clusters(Me._current).VarianceFactors(Me._loopIndex), Me._formats(5))
             End If
             If Me._includeNotes <> 0 Then
                 ' Index 0 gives the leading coefficient with no row label; each later term is the

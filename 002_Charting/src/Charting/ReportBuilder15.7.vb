@@ -28,12 +28,12 @@ Partial Friend NotInheritable Class ReportBuilder15
             ' (observations - 1)). For example, coefficient 0.5, value 36 and 10 observations give
             ' 0.5 * sqrt(36 / 9) = 1.0.
             _rowValues(1) = FormatHelpers.FormatNumber(_clusters(_dataCount).Coefficients(_loopIndex) * Math.Sqrt(Math.Abs(_values(_column)) / (_observationCount - 1)), _formats(1))
-            ' The first row has no predecessor, so its step is its own level. Levels 2, 5, 9 give
-            ' steps 2, 3, 4.
+            ' The first row has no predecessor, so its step is its own R-squared. Values 0.2, 0.5, 0.9 give
+            ' steps 0.2, 0.3, 0.4.
             If _loopIndex = 1 Then
-                _currentDelta = _clusters(_loopIndex).Level
+                _currentDelta = _clusters(_loopIndex).RSquared
             Else
-                _currentDelta = _clusters(_loopIndex).Level - _clusters(_loopIndex - 1).Level
+                _currentDelta = _clusters(_loopIndex).RSquared - _clusters(_loopIndex - 1).RSquared
             End If
 
             _rowValues(2) = FormatHelpers.FormatNumber(_currentDelta, _formats(3))
@@ -164,16 +164,16 @@ Partial Friend NotInheritable Class ReportBuilder15
             End If
             _itemCount = _itemCount + 1
 
-            _extras(1) = _clusters(_dataCount).InflationFactors(_loopIndex)
+            _extras(1) = _clusters(_dataCount).VarianceFactors(_loopIndex)
             ' Any factor above 10 switches the closing remark after the loop.
-            If _clusters(_dataCount).InflationFactors(_loopIndex) > 10 Then
+            If _clusters(_dataCount).VarianceFactors(_loopIndex) > 10 Then
                 _dimension = 1
             End If
 
-            If _clusters(_dataCount).InflationFactors(_loopIndex) > 0 Then
+            If _clusters(_dataCount).VarianceFactors(_loopIndex) > 0 Then
                 ' The rate is 1 - 1/factor and the remainder is 1/factor. A factor of 4 gives 0.75
                 ' and 0.25.
-                _extras(2) = 1.0 - 1.0 / _clusters(_dataCount).InflationFactors(_loopIndex)
+                _extras(2) = 1.0 - 1.0 / _clusters(_dataCount).VarianceFactors(_loopIndex)
                 _extras(3) = 1 - _extras(2)
             End If
 

@@ -31,6 +31,7 @@ Namespace Charting
         Private _variance As Double
         Private _degreesOfFreedom As Double
         Private _minValue As Double
+        Private _currentValue As Double
         Private _residual As Double
         Private _explainedSum As Double
         Private _total As Double

@@ -43,18 +43,18 @@ Partial Friend NotInheritable Class ReportBuilder2
 		For CellValue = 0 To ItemCount
 			If CellValue = 0 Then
 				' Row 0 has no X of its own, so it is placed at a tenth of the first item's X. For
-				' example, Cells(1).XValue = 5 gives X = 0.5. Its Y values still come from
+				' example, Cells(1).CellValue = 5 gives X = 0.5. Its Y values still come from
 				' Cells(0).
-				PlotX = Cells(1).XValue / 10
+				PlotX = Cells(1).CellValue / 10
 			Else
-				PlotX = Cells(CellValue).XValue
+				PlotX = Cells(CellValue).CellValue
 			End If
 			For LoopIndex = 1 To ColumnCount2
 				PlotRowCount = PlotRowCount + 1
 				With plotArray(PlotRowCount)
 					.X = PlotX
 					.Group = LoopIndex
-					.Y = Cells(CellValue).YValues1(LoopIndex)
+					.Y = Cells(CellValue).Deviations(LoopIndex)
 					.W = 1
 					.F = 1
 					.Text = ""
@@ -105,17 +105,17 @@ Partial Friend NotInheritable Class ReportBuilder2
 		PlotRowCount = 0
 		For CellValue = 0 To ItemCount
 			If CellValue = 0 Then
-				' Same offset as the first plot: row 0 sits at a tenth of Cells(1).XValue.
-				PlotX = Cells(1).XValue / 10
+				' Same offset as the first plot: row 0 sits at a tenth of Cells(1).CellValue.
+				PlotX = Cells(1).CellValue / 10
 			Else
-				PlotX = Cells(CellValue).XValue
+				PlotX = Cells(CellValue).CellValue
 			End If
 			For LoopIndex = 1 To ColumnCount2
 				PlotRowCount = PlotRowCount + 1
 				With plotArray(PlotRowCount)
 					.X = PlotX
 					.Group = LoopIndex
-					.Y = Cells(CellValue).YValues2(LoopIndex)
+					.Y = Cells(CellValue).VarianceFactors(LoopIndex)
 					.W = 1
 					.F = 1
 					.Text = ""

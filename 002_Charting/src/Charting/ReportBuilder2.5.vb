@@ -61,11 +61,11 @@ Namespace Charting
                         ' observed value.
                         _residuals(_residualCount) = _plotYValues(CellValue)
                     End If
-                    ' Runs after the residual is copied into _residuals, so that array keeps
-                    ' untransformed values.
-                    If needsExtra = -1 Then
-                        ExportHelpers.TransformValue(_predicted, 1, _transformType, _currentRow, _transformParameter, _transformShift)
-                        ExportHelpers.TransformValue(_plotYValues(CellValue), 2, _transformType, _currentRow, _transformParameter, _transformShift)
+                    ' Stores the predicted value and the residual of the row in the data sheet when
+                    ' storing is asked for.
+                    If _needsExtra = -1 Then
+                        ExportHelpers.StoreResultValue(_predicted, 1, _storeItem, _currentRow, _countsA, _indexTable)
+                        ExportHelpers.StoreResultValue(_plotYValues(CellValue), 2, _storeItem, _currentRow, _countsA, _indexTable)
                     End If
                 End If
             Next

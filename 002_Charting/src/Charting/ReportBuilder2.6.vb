@@ -66,10 +66,10 @@ Partial Friend NotInheritable Class ReportBuilder2
 			PrevIndex = LoopIndex - 1
 			' Exact zero and values of at least 1E-8 use ColumnFormats(2); negatives and tiny
 			' positives are written with CStr instead.
-			If Cells(PrevIndex).min >= 0.00000001 Or Cells(PrevIndex).min = 0.0# Then
-				DisplayValues(LoopIndex) = FormatHelpers.FormatNumber(Cells(PrevIndex).min, ColumnFormats(2))
+			If Cells(PrevIndex).CellValue >= 0.00000001 Or Cells(PrevIndex).CellValue = 0.0# Then
+				DisplayValues(LoopIndex) = FormatHelpers.FormatNumber(Cells(PrevIndex).CellValue, ColumnFormats(2))
 			Else
-				DisplayValues(LoopIndex) = CStr(Cells(PrevIndex).min)
+				DisplayValues(LoopIndex) = CStr(Cells(PrevIndex).CellValue)
 			End If
 		Next
 		ReDim ColumnHeaders(ColumnCount2)
@@ -80,8 +80,8 @@ Partial Friend NotInheritable Class ReportBuilder2
 		ReDim Report(ItemCount + 1, ColumnCount2)
 		For DataRowIndex = 1 To ItemCount + 1
 			For LoopIndex = 1 To ColumnCount2
-				' The detail page prints the s values; the summary page prints ep.
-				Report(DataRowIndex, LoopIndex) = Cells(DataRowIndex - 1).s(LoopIndex)
+				' The detail page prints Deviations; the summary page prints VarianceFactors.
+				Report(DataRowIndex, LoopIndex) = Cells(DataRowIndex - 1).Deviations(LoopIndex)
 			Next
 		Next
 		Call MatrixPrinter.PrintMatrixTable(0, MatPrinter, Report, DisplayValues, ColumnHeaders, GroupLabels, Header)
@@ -115,10 +115,10 @@ Partial Friend NotInheritable Class ReportBuilder2
 		ReDim DisplayValues(ItemCount + 1)
 		For LoopIndex = 1 To ItemCount + 1
 			PrevIndex = LoopIndex - 1
-			If Cells(PrevIndex).min >= 0.00000001 Or Cells(PrevIndex).min = 0.0# Then
-				DisplayValues(LoopIndex) = FormatHelpers.FormatNumber(Cells(PrevIndex).min, ColumnFormats(2))
+			If Cells(PrevIndex).CellValue >= 0.00000001 Or Cells(PrevIndex).CellValue = 0.0# Then
+				DisplayValues(LoopIndex) = FormatHelpers.FormatNumber(Cells(PrevIndex).CellValue, ColumnFormats(2))
 			Else
-				DisplayValues(LoopIndex) = CStr(Cells(PrevIndex).min)
+				DisplayValues(LoopIndex) = CStr(Cells(PrevIndex).CellValue)
 			End If
 		Next
 		ReDim ColumnHeaders(ColumnCount2)
@@ -127,7 +127,7 @@ Partial Friend NotInheritable Class ReportBuilder2
 		ReDim Report(ItemCount + 1, ColumnCount2)
 		For DataRowIndex = 1 To ItemCount + 1
 			For LoopIndex = 1 To ColumnCount2
-				Report(DataRowIndex, LoopIndex) = Cells(DataRowIndex - 1).ep(LoopIndex)
+				Report(DataRowIndex, LoopIndex) = Cells(DataRowIndex - 1).VarianceFactors(LoopIndex)
 			Next
 		Next
 		Call MatrixPrinter.PrintMatrixTable(0, MatPrinter, Report, DisplayValues, ColumnHeaders, GroupLabels, Header)

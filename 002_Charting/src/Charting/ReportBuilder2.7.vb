@@ -68,21 +68,21 @@ Partial Friend NotInheritable Class ReportBuilder2
 		DataRowIndex = 1
 		Do While DataRowIndex <= ItemCount + 1
 			PrevRowIndex = DataRowIndex - 1
-			Report(DataRowIndex, 1) = Cells(PrevRowIndex).Estimate
+			Report(DataRowIndex, 1) = Cells(PrevRowIndex).RSquared
 			Report(DataRowIndex, 2) = Cells(PrevRowIndex).ResidualSpread
 			SumOfSquares = 0.0#
 			' Seeding the maximum from Values(1) instead of zero keeps it correct when every value
 			' is negative.
-			MaxValue = Cells(PrevRowIndex).Values(1)
+			MaxValue = Cells(PrevRowIndex).VarianceFactors(1)
 			Sum = 0.0#
 			For LoopIndex = 1 To ColumnCount2
 
-				CurrentValue = Cells(PrevRowIndex).Values(LoopIndex)
+				CurrentValue = Cells(PrevRowIndex).VarianceFactors(LoopIndex)
 				Sum = Sum + CurrentValue
 				If MaxValue < CurrentValue Then
 					MaxValue = CurrentValue
 				End If
-				' The sum of squares comes from Deviations, not Values. For example, deviations 1
+				' The sum of squares comes from Deviations, not VarianceFactors. For example, deviations 1
 				' and -2 give 5.
 				SumOfSquares = SumOfSquares + Cells(PrevRowIndex).Deviations(LoopIndex) ^ 2.0#
 

@@ -30,14 +30,14 @@ Partial Friend NotInheritable Class ReportBuilder2
 			' ReDim clears every cell to Nothing for each row, so row 0 (headings only) never
 			' shows values left from an earlier row.
 			ReDim _cellValues(6)
-			_cellValues(1) = Cells(GroupIndex).rRowHeading(LoopIndex)
-			_cellValues(2) = Cells(0).rRowHeading(LoopIndex)
+			_cellValues(1) = Cells(GroupIndex).Coefficients(LoopIndex)
+			_cellValues(2) = Cells(0).Coefficients(LoopIndex)
 			' Row 0 fills only the heading cells. The deviation and column cells start at row 1.
 			If LoopIndex > 0 Then
 				_cellValues(3) = FormatHelpers.FormatNumber(Cells(GroupIndex).Deviations(LoopIndex), ColumnFormats(1))
 				_cellValues(4) = FormatHelpers.FormatNumber(Cells(0).Deviations(LoopIndex), ColumnFormats(1))
-				_cellValues(5) = Cells(GroupIndex).rColumnHeading(LoopIndex)
-				_cellValues(6) = Cells(0).rColumnHeading(LoopIndex)
+				_cellValues(5) = Cells(GroupIndex).StandardErrors(LoopIndex)
+				_cellValues(6) = Cells(0).StandardErrors(LoopIndex)
 			End If
 			ReportPrinter.WriteCell((GroupLabels(LoopIndex)), 0, _cellValues(1), IsDouble, _cellValues(2), IsDouble, _cellValues(3), IsDouble, _cellValues(4), IsDouble, _cellValues(5), IsDouble, _cellValues(6), IsDouble, Header)
 			' A page closes when it holds MaxCount rows or on the last row. Resetting the count to
@@ -47,7 +47,7 @@ Partial Friend NotInheritable Class ReportBuilder2
 				ReportPrinter.Commit(Header)
 				' These summary rows follow every page, not just the last. Each one puts the
 				' selected group beside the reference group in Cells(0).
-				ReportPrinter.WriteCell(Labels(30), 0, FormatHelpers.FormatNumber(Cells(GroupIndex).rCriticalValue, ColumnFormats(3)), IsDouble, FormatHelpers.FormatNumber(Cells(0).rCriticalValue, ColumnFormats(3)), IsDouble, Header)
+				ReportPrinter.WriteCell(Labels(30), 0, FormatHelpers.FormatNumber(Cells(GroupIndex).RSquared, ColumnFormats(3)), IsDouble, FormatHelpers.FormatNumber(Cells(0).RSquared, ColumnFormats(3)), IsDouble, Header)
 				ReportPrinter.WriteCell(StringTable2.GetText(755524), 0, FormatHelpers.FormatNumber(Cells(GroupIndex).ResidualSpread, ColumnFormats(4)), IsDouble, FormatHelpers.FormatNumber(Cells(0).ResidualSpread, ColumnFormats(4)), IsDouble, Header)
 				ReportPrinter.Commit(Header)
 				_linesOnPage = 0
@@ -85,40 +85,40 @@ Partial Friend NotInheritable Class ReportBuilder2
 			End If
 			_linesOnPage = _linesOnPage + 1
 			ReDim _cellValues(6)
-			_cellValues(1) = Cells(GroupIndex).rRowHeading(LoopIndex)
+			_cellValues(1) = Cells(GroupIndex).Coefficients(LoopIndex)
 			If LoopIndex > 0 Then
-				_cellValues(2) = Cells(GroupIndex).rColumnHeading(LoopIndex)
+				_cellValues(2) = Cells(GroupIndex).StandardErrors(LoopIndex)
 				_cellValues(3) = FormatHelpers.FormatNumber(Cells(GroupIndex).Deviations(LoopIndex), ColumnFormats(1))
-				_cellValues(4) = FormatHelpers.FormatNumber(Cells(GroupIndex).rRatio(LoopIndex), ColumnFormats(5))
+				_cellValues(4) = FormatHelpers.FormatNumber(Cells(GroupIndex).VarianceFactors(LoopIndex), ColumnFormats(5))
 			End If
 			If _showNotes <> 0 Then
 				If LoopIndex = 0 Then
 					' When IsDouble is 2, the value goes through CSng first, so the note shows
 					' single precision.
 					If IsDouble = 2 Then
-						_notesText = CStr(CSng(Cells(GroupIndex).rRowHeading(LoopIndex)))
+						_notesText = CStr(CSng(Cells(GroupIndex).Coefficients(LoopIndex)))
 					Else
-						_notesText = CStr(Cells(GroupIndex).rRowHeading(LoopIndex))
+						_notesText = CStr(Cells(GroupIndex).Coefficients(LoopIndex))
 					End If
 				Else
 					' If row 0 left the text empty, this row starts the text instead of appending
 					' to it.
 					If Len(_notesText) = 0 Then
 						If IsDouble = 2 Then
-							_notesText = CStr(CSng(Cells(GroupIndex).rRowHeading(LoopIndex))) + StringTable2.GetText(181313) + GroupLabels(LoopIndex)
+							_notesText = CStr(CSng(Cells(GroupIndex).Coefficients(LoopIndex))) + StringTable2.GetText(181313) + GroupLabels(LoopIndex)
 						Else
-							_notesText = CStr(Cells(GroupIndex).rRowHeading(LoopIndex)) + StringTable2.GetText(181313) + GroupLabels(LoopIndex)
+							_notesText = CStr(Cells(GroupIndex).Coefficients(LoopIndex)) + StringTable2.GetText(181313) + GroupLabels(LoopIndex)
 						End If
 					Else
 						' The separator is added only before non-negative values, so a negative
 						' value follows the previous entry directly.
-						If Cells(GroupIndex).rRowHeading(LoopIndex) >= 0 Then
+						If Cells(GroupIndex).Coefficients(LoopIndex) >= 0 Then
 							_notesText = _notesText + StringTable2.GetText(181242)
 						End If
 						If IsDouble = 2 Then
-							_notesText = _notesText + CStr(CSng(Cells(GroupIndex).rRowHeading(LoopIndex))) + StringTable2.GetText(181313) + GroupLabels(LoopIndex)
+							_notesText = _notesText + CStr(CSng(Cells(GroupIndex).Coefficients(LoopIndex))) + StringTable2.GetText(181313) + GroupLabels(LoopIndex)
 						Else
-							_notesText = _notesText + CStr(Cells(GroupIndex).rRowHeading(LoopIndex)) + StringTable2.GetText(181313) + GroupLabels(LoopIndex)
+							_notesText = _notesText + CStr(Cells(GroupIndex).Coefficients(LoopIndex)) + StringTable2.GetText(181313) + GroupLabels(LoopIndex)
 						End If
 					End If
 				End If

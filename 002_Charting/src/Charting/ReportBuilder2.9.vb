@@ -112,13 +112,13 @@ Partial Friend NotInheritable Class ReportBuilder2
                 ReportPrinter.SetPosition(Header, 0, 0)
             End If
             _linesOnPage = _linesOnPage + 1
-            _rowValues(1) = Cells(0).Values(LoopIndex)
+            _rowValues(1) = Cells(0).VarianceFactors(LoopIndex)
             ' A single value above 10 anywhere selects the second closing note after all pages.
             If _rowValues(1) > 10 Then _hasLargeValue = 1
-            If Cells(0).Values(LoopIndex) > 0 Then
+            If Cells(0).VarianceFactors(LoopIndex) > 0 Then
                 ' For a value v, the row shows 1 - 1/v and 1/v. For v = 4 that gives 0.75 and
                 ' 0.25.
-                _rowValues(2) = 1.0# - 1.0# / Cells(0).Values(LoopIndex)
+                _rowValues(2) = 1.0# - 1.0# / Cells(0).VarianceFactors(LoopIndex)
                 _rowValues(3) = 1 - _rowValues(2)
             End If
             ReportPrinter.WriteCell(GroupLabels(LoopIndex), 0, FormatHelpers.FormatNumber(_rowValues(1), ColumnFormats(5)), IsDouble, FormatHelpers.FormatNumber(_rowValues(2), ColumnFormats(3)), IsDouble, FormatHelpers.FormatNumber(_rowValues(3), ColumnFormats(3)), IsDouble, Header)

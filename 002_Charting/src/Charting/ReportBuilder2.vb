@@ -264,6 +264,21 @@ Partial Friend NotInheritable Class ReportBuilder2
     Private _footerLabels() As String
     Private _textsC() As String
     Private Values() As Double
+    Private _predicted As Double
+    Private _observedValues() As Object
+    Private _residuals() As Double
+    Private _residualCount As Integer
+    Private _currentRow As Integer
+    Private _columnIndex As Integer
+    Private _storeItem As Integer
+    Private _interceptSumSquares As Double
+    Private _modelDf As Integer
+    Private _errorDf As Integer
+    Private _meanSquareError As Double
+    Private _meanSquareModel As Double
+    Private _fRatio As Double
+    Private _probability As Double
+    Private _coefficientOfVariation As Double
 
     ''' <summary>
     ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
