@@ -13,7 +13,7 @@ Partial Module ChartStructures
 			
 			' Everything below indexes Axis(0) through Axis(3), so after this call Axis must hold
 			' at least four elements.
-			ChartHelpers.AxesDefaults(3, Axis)
+			ChartHelpers.InitializeAxes(3, Axis)
 
 			' ReDim with an upper bound of 1 gives two elements. Index 0 is set up below as a
 			' vertical grid line and index 1 as a horizontal one.

@@ -40,7 +40,7 @@ Partial Module StatisticalTypes
 
 
     <System.Serializable()> _
-    Structure BoxCoxType
+    Partial Structure BoxCoxType
         Implements System.ICloneable
         Public SampleCount As Integer
         Public NumFiltered As Integer
