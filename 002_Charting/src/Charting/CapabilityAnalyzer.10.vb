@@ -115,11 +115,11 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 				RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(_columnIndex))
 			End If
 
-			ExportHelpers.CheckLowHigh(_observations(_columnIndex).xbar, 1, 1, _observations(_columnIndex).Row, _pairOrder, _cellIndices)
+			ExportHelpers.StoreResultValue(_observations(_columnIndex).xbar, 1, 1, _observations(_columnIndex).Row, _pairOrder, _cellIndices)
 			If (_chartParams.RangeChart = 0) Then
-				ExportHelpers.CheckLowHigh(_observations(_columnIndex).Range, 2, 1, _observations(_columnIndex).Row, _pairOrder, _cellIndices)
+				ExportHelpers.StoreResultValue(_observations(_columnIndex).Range, 2, 1, _observations(_columnIndex).Row, _pairOrder, _cellIndices)
 			Else
-				ExportHelpers.CheckLowHigh(_observations(_columnIndex).StandardDeviation, 2, 1, _observations(_columnIndex).Row, _pairOrder, _cellIndices)
+				ExportHelpers.StoreResultValue(_observations(_columnIndex).StandardDeviation, 2, 1, _observations(_columnIndex).Row, _pairOrder, _cellIndices)
 			End If
 		Next
 	End Sub

@@ -12,8 +12,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 
         ' Both row ranges are clipped to RowStop first. First and Last then span the union of the
         ' calculation rows and the chart rows.
-        ClipRows(_chartParams.RowStop, _chartParams.CalcRows)
-        ClipRows(_chartParams.RowStop, _chartParams.ChartRows)
+        ControlChartHelpers.ComputeRowRange(_chartParams.RowStop, _chartParams.CalcRows)
+        ControlChartHelpers.ComputeRowRange(_chartParams.RowStop, _chartParams.ChartRows)
         _chartParams.First = _chartParams.CalcRows.First
         _chartParams.Last = _chartParams.CalcRows.Last
         If _chartParams.ChartRows.Last > _chartParams.Last Then _chartParams.Last = _chartParams.ChartRows.Last
@@ -253,9 +253,9 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                     RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(268331) & _currentRow)
                 End If
                 If ConditionChecker.TryAdvance(_currentRow) Then
-                    _isReady = RowIsUsed(_currentRow)
+                    _isReady = ControlChartHelpers.RowInUse(_currentRow, _chartParams)
                     If _isReady Then
-                        ExportHelpers.FillValueArrays(_currentRow, _labelIndex, _valueItems, _rawValues, _pageWidth)
+                        ExportHelpers.ApplyRowValues(_currentRow, _labelIndex, _valueItems, _rawValues, _pageWidth)
                         If _pageWidth <> 0 Then
                             If _chartParams.LabelVar > 0 AndAlso _valueItems(_labelIndex).IsMissing Then
                                 _pageWidth = _pageWidth - 1

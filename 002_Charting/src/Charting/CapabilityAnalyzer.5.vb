@@ -37,7 +37,7 @@ Namespace Charting
                 ' and a largest size of 3.
                 For _currentRow = _chartParams.First To _chartParams.Last
                     If ConditionChecker.TryAdvance(_currentRow) Then
-                        _isReady = IsRowSelected(_currentRow)
+                        _isReady = ControlChartHelpers.RowInUse(_currentRow, _chartParams)
                         If _isReady Then
                             '**********************************************************
                             '* Start the subgroup size with the first value.          *
@@ -96,7 +96,7 @@ Namespace Charting
                 _controlLimitCount = 1
                 For _currentRow = _chartParams.First To _chartParams.Last
                     If ConditionChecker.TryAdvance(_currentRow) Then
-                        _isReady = IsRowSelected(_currentRow)
+                        _isReady = ControlChartHelpers.RowInUse(_currentRow, _chartParams)
                         If _isReady Then
                             SubgroupSize = SubgroupSize + 1
                             ' For fixed subgroups, SubgroupSize is the given size and is not reset
@@ -187,7 +187,7 @@ Namespace Charting
                 ' reads it to find which segments the data row falls in.
                 For _currentRow = _chartParams.First To _chartParams.Last
                     If ConditionChecker.TryAdvance(_currentRow) Then
-                        _isReady = IsRowSelected(_currentRow)
+                        _isReady = ControlChartHelpers.RowInUse(_currentRow, _chartParams)
                         If _isReady Then
                             '*********************************************************************
                             '* For the first values                                              *
@@ -316,7 +316,7 @@ Namespace Charting
                 SubgroupLVIndex = 0
                 For _currentRow = _chartParams.First To _chartParams.Last
                     If ConditionChecker.TryAdvance(_currentRow) Then
-                        _isReady = IsRowSelected(_currentRow)
+                        _isReady = ControlChartHelpers.RowInUse(_currentRow, _chartParams)
                         If _isReady Then
                             SubgroupLVIndex = SubgroupLVIndex + 1
                             '************************************

@@ -14,8 +14,8 @@ Partial Friend NotInheritable Class ChartBuilder
 		' as the first moving range.
 		Const LGHT As Double = 1.7E+308
 
-		InitializeRowSegments(_chartParams.RowStop, _chartParams.CalcRows)
-		InitializeRowSegments(_chartParams.RowStop, _chartParams.ChartRows)
+		ControlChartHelpers.ComputeRowRange(_chartParams.RowStop, _chartParams.CalcRows)
+		ControlChartHelpers.ComputeRowRange(_chartParams.RowStop, _chartParams.ChartRows)
 
 		'setup first and last row - allow for different range for charts
 

@@ -38,7 +38,7 @@ Partial Friend NotInheritable Class ChartBuilder
          For _currentRow = _chartParams.First To _chartParams.Last
 
             If ConditionChecker.TryAdvance(_currentRow) Then
-               _isEnabled = OKtoObs(_currentRow)
+               _isEnabled = ControlChartHelpers.RowInUse(_currentRow, _chartParams)
 
                If _isEnabled Then
                   If _isFirstRow Then
@@ -94,7 +94,7 @@ Partial Friend NotInheritable Class ChartBuilder
 
          For _currentRow = _chartParams.First To _chartParams.Last
             If ConditionChecker.TryAdvance(_currentRow) Then
-               _isEnabled = OKtoObs(_currentRow)
+               _isEnabled = ControlChartHelpers.RowInUse(_currentRow, _chartParams)
 
                If _isEnabled = True Then
                   DataCount = DataCount + 1
@@ -169,7 +169,7 @@ Partial Friend NotInheritable Class ChartBuilder
 
          For _currentRow = _chartParams.First To _chartParams.Last
             If ConditionChecker.TryAdvance(_currentRow) Then
-               _isEnabled = OKtoObs(_currentRow)
+               _isEnabled = ControlChartHelpers.RowInUse(_currentRow, _chartParams)
 
                If _isEnabled Then
                   If _isFirstRow Then
@@ -266,7 +266,7 @@ Partial Friend NotInheritable Class ChartBuilder
 
          For _currentRow = _chartParams.First To _chartParams.Last
             If ConditionChecker.TryAdvance(_currentRow) Then
-               _isEnabled = OKtoObs(_currentRow)
+               _isEnabled = ControlChartHelpers.RowInUse(_currentRow, _chartParams)
 
                If _isEnabled Then
                   DataLength = DataLength + 1

@@ -24,12 +24,12 @@ Friend NotInheritable Partial Class ChartBuilder
 
             ' Column 1 holds X-bar. Column 2 holds the range or the standard deviation, depending
             ' on RangeChart.
-            ExportHelpers.WriteGridValue(RuleFlags(_ticksPerAxis).xbar, 1, 1, RuleFlags(_ticksPerAxis).Row, _rankOrder, _gridIndices)
+            ExportHelpers.StoreResultValue(RuleFlags(_ticksPerAxis).xbar, 1, 1, RuleFlags(_ticksPerAxis).Row, _rankOrder, _gridIndices)
 
             If _chartParams.RangeChart = 0 Then
-                ExportHelpers.WriteGridValue(RuleFlags(_ticksPerAxis).Range, 2, 1, RuleFlags(_ticksPerAxis).Row, _rankOrder, _gridIndices)
+                ExportHelpers.StoreResultValue(RuleFlags(_ticksPerAxis).Range, 2, 1, RuleFlags(_ticksPerAxis).Row, _rankOrder, _gridIndices)
             Else
-                ExportHelpers.WriteGridValue(RuleFlags(_ticksPerAxis).StandardDeviation, 2, 1, RuleFlags(_ticksPerAxis).Row, _rankOrder, _gridIndices)
+                ExportHelpers.StoreResultValue(RuleFlags(_ticksPerAxis).StandardDeviation, 2, 1, RuleFlags(_ticksPerAxis).Row, _rankOrder, _gridIndices)
             End If
         Next
     End Sub

@@ -3,8 +3,8 @@ Partial Friend NotInheritable Class ChartData
 
     Private Sub BuildChart()
 
-        ParseRowRanges(_parameters.RowStop, _parameters.CalcRows)
-        ParseRowRanges(_parameters.RowStop, _parameters.ChartRows)
+        ControlChartHelpers.ComputeRowRange(_parameters.RowStop, _parameters.CalcRows)
+        ControlChartHelpers.ComputeRowRange(_parameters.RowStop, _parameters.ChartRows)
         _parameters.First = _parameters.CalcRows.First
         _parameters.Last = _parameters.CalcRows.Last
         ' First and Last span the union of the calculation rows and the charted rows. The later
@@ -340,7 +340,7 @@ Partial Friend NotInheritable Class ChartData
                     RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & _rowCursor)
                 End If
                 If ConditionChecker.TryAdvance(_rowCursor) Then
-                    _isCalculated = IsRowIncluded(_rowCursor)
+                    _isCalculated = ControlChartHelpers.RowInUse(_rowCursor, _parameters)
                     If _isCalculated Then
                         ' The missing count for a row includes its label and point-label cells,
                         ' which are removed below.

@@ -22,7 +22,7 @@ Namespace Charting
                 _parameters.SubgroupSize = 0
                 For _rowCursor = _parameters.First To _parameters.Last
                     If ConditionChecker.TryAdvance(_rowCursor) Then
-                        _isCalculated = rowok(_rowCursor)
+                        _isCalculated = ControlChartHelpers.RowInUse(_rowCursor, _parameters)
                         If _isCalculated Then
                             ' Rows before the first non-blank grouping value are skipped. s2
                             ' starts as that first value so the next row is compared with it.
@@ -65,7 +65,7 @@ Namespace Charting
                 _maxSubgroupCount = 1
                 For _rowCursor = _parameters.First To _parameters.Last
                     If ConditionChecker.TryAdvance(_rowCursor) Then
-                        _isCalculated = rowok(_rowCursor)
+                        _isCalculated = ControlChartHelpers.RowInUse(_rowCursor, _parameters)
                         If _isCalculated Then
                             count = count + 1
                             If count > _parameters.SubgroupSize Then
@@ -127,7 +127,7 @@ Namespace Charting
             If _parameters.SubgroupType = 0 Then
                 For _rowCursor = _parameters.First To _parameters.Last
                     If ConditionChecker.TryAdvance(_rowCursor) Then
-                        _isCalculated = rowok(_rowCursor)
+                        _isCalculated = ControlChartHelpers.RowInUse(_rowCursor, _parameters)
                         If _isCalculated Then
                             If _firstRow Then
                                 varvalue.Row = _rowCursor
@@ -210,7 +210,7 @@ Namespace Charting
                 slot = 0
                 For _rowCursor = _parameters.First To _parameters.Last
                     If ConditionChecker.TryAdvance(_rowCursor) Then
-                        _isCalculated = rowok(_rowCursor)
+                        _isCalculated = ControlChartHelpers.RowInUse(_rowCursor, _parameters)
                         If _isCalculated Then
                             slot = slot + 1
                             ' The first subgroup's labels are read here because the slot >

@@ -81,12 +81,12 @@ Partial Friend NotInheritable Class ChartData
                 Call RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(_convergenceCount))
             End If
 
-            ExportHelpers.WriteCellValue(_subgroups(_convergenceCount).xbar, 1, 1, _subgroups(_convergenceCount).Row, _mapIndices, _cellIndices)
+            ExportHelpers.StoreResultValue(_subgroups(_convergenceCount).xbar, 1, 1, _subgroups(_convergenceCount).Row, _mapIndices, _cellIndices)
             ' Column 2 holds the range for a range chart and the standard deviation otherwise.
             If _parameters.RangeChart = 0 Then
-                ExportHelpers.WriteCellValue(_subgroups(_convergenceCount).Range, 2, 1, _subgroups(_convergenceCount).Row, _mapIndices, _cellIndices)
+                ExportHelpers.StoreResultValue(_subgroups(_convergenceCount).Range, 2, 1, _subgroups(_convergenceCount).Row, _mapIndices, _cellIndices)
             Else
-                ExportHelpers.WriteCellValue(_subgroups(_convergenceCount).StandardDeviation, 2, 1, _subgroups(_convergenceCount).Row, _mapIndices, _cellIndices)
+                ExportHelpers.StoreResultValue(_subgroups(_convergenceCount).StandardDeviation, 2, 1, _subgroups(_convergenceCount).Row, _mapIndices, _cellIndices)
             End If
         Next
     End Sub

@@ -3,8 +3,8 @@ Namespace Charting
 
         Private Sub BuildChartData()
             ' The row stop must cut both row sets before First and Last are taken from them.
-            ApplyRowStop(_parameters.RowStop, _parameters.CalcRows)
-            ApplyRowStop(_parameters.RowStop, _parameters.ChartRows)
+            ControlChartHelpers.ComputeRowRange(_parameters.RowStop, _parameters.CalcRows)
+            ControlChartHelpers.ComputeRowRange(_parameters.RowStop, _parameters.ChartRows)
 
             ' First..Last must cover both the calculation rows and the charted rows, so it is
             ' their union.
@@ -408,7 +408,7 @@ Namespace Charting
                     End If
                     If ConditionChecker.TryAdvance(_currentRow) = True Then
 
-                        _isDirty = IsRowIncluded(_currentRow)
+                        _isDirty = ControlChartHelpers.RowInUse(_currentRow, _parameters)
                         If _isDirty = True Then
 
                             ExportHelpers.ApplyRowValues(_currentRow, _labelIndex, _valueRecords, _headerCells,

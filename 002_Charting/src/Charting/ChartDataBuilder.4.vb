@@ -23,7 +23,7 @@ Partial Friend NotInheritable Class ChartDataBuilder
             _parameters.SubgroupSize = 0
             For _currentRow = _parameters.First To _parameters.Last
                 If ConditionChecker.TryAdvance(_currentRow) Then
-                    _isDirty = RowHasData(_currentRow)
+                    _isDirty = ControlChartHelpers.RowInUse(_currentRow, _parameters)
                     If _isDirty Then
 
                         If _isFirstRow Then
@@ -64,7 +64,7 @@ Partial Friend NotInheritable Class ChartDataBuilder
             _qcRowCount = 1
             For _currentRow = _parameters.First To _parameters.Last
                 If ConditionChecker.TryAdvance(_currentRow) Then
-                    _isDirty = RowHasData(_currentRow)
+                    _isDirty = ControlChartHelpers.RowInUse(_currentRow, _parameters)
                     If _isDirty Then
                         memberCount += 1
                         ' Wraps every SubgroupSize rows. For example, 7 data rows with size 3 give
@@ -133,7 +133,7 @@ Partial Friend NotInheritable Class ChartDataBuilder
         If _parameters.SubgroupType = 0 Then
             For _currentRow = _parameters.First To _parameters.Last
                 If ConditionChecker.TryAdvance(_currentRow) Then
-                    _isDirty = RowHasData(_currentRow)
+                    _isDirty = ControlChartHelpers.RowInUse(_currentRow, _parameters)
                     If _isDirty Then
                         If _isFirstRow Then
                             subgroupValue.Row = _currentRow
@@ -211,7 +211,7 @@ Partial Friend NotInheritable Class ChartDataBuilder
             groupColumn = 0 ' This is the column of the next observation
             For _currentRow = _parameters.First To _parameters.Last
                 If ConditionChecker.TryAdvance(_currentRow) Then
-                    _isDirty = RowHasData(_currentRow)
+                    _isDirty = ControlChartHelpers.RowInUse(_currentRow, _parameters)
                     If _isDirty Then
                         groupColumn += 1 ' Increment the column
                         ' The wrap below only labels later groups, so the first group takes its

@@ -24,13 +24,13 @@ Partial Friend NotInheritable Class ChartDataBuilder
             End If
 
             ' The mean is stored with 1 and the spread statistic with 2 in the same row.
-            ExportHelpers.StoreValue(XbarTypes(_xbarIndex).xbar, 1, 1, XbarTypes(_xbarIndex).Row, _errorFlags, _cellCounts)
+            ExportHelpers.StoreResultValue(XbarTypes(_xbarIndex).xbar, 1, 1, XbarTypes(_xbarIndex).Row, _errorFlags, _cellCounts)
 
             ' RangeChart 0 stores the range; any other value stores the standard deviation.
             If _parameters.RangeChart = 0 Then
-                ExportHelpers.StoreValue(XbarTypes(_xbarIndex).Range, 2, 1, XbarTypes(_xbarIndex).Row, _errorFlags, _cellCounts)
+                ExportHelpers.StoreResultValue(XbarTypes(_xbarIndex).Range, 2, 1, XbarTypes(_xbarIndex).Row, _errorFlags, _cellCounts)
             Else
-                ExportHelpers.StoreValue(XbarTypes(_xbarIndex).StandardDeviation, 2, 1, XbarTypes(_xbarIndex).Row, _errorFlags, _cellCounts)
+                ExportHelpers.StoreResultValue(XbarTypes(_xbarIndex).StandardDeviation, 2, 1, XbarTypes(_xbarIndex).Row, _errorFlags, _cellCounts)
             End If
         Next
 

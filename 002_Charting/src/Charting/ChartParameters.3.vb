@@ -12,8 +12,8 @@ Partial Friend NotInheritable Class ChartParameters
 		Dim obsIndex As Integer
 		Dim lastObs As Integer
 
-		SetRowRange(_chartParams.RowStop, _chartParams.CalcRows)
-		SetRowRange(_chartParams.RowStop, _chartParams.ChartRows)
+		ControlChartHelpers.ComputeRowRange(_chartParams.RowStop, _chartParams.CalcRows)
+		ControlChartHelpers.ComputeRowRange(_chartParams.RowStop, _chartParams.ChartRows)
 		_chartParams.First = _chartParams.CalcRows.First
 		_chartParams.Last = _chartParams.CalcRows.Last
 		If _chartParams.ChartRows.Last > _chartParams.Last Then

@@ -34,7 +34,7 @@ Partial Friend NotInheritable Class ChartParameters
             ' inside the loop sees the row being processed.
             For CurrentRow = _chartParams.First To _chartParams.Last
                 If ConditionChecker.TryAdvance(CurrentRow) Then
-                    IsAutoScale = IsValidRow(CurrentRow)
+                    IsAutoScale = ControlChartHelpers.RowInUse(CurrentRow, _chartParams)
                     If IsAutoScale Then
                         If IsCentered Then
                             p = 1
@@ -79,7 +79,7 @@ Partial Friend NotInheritable Class ChartParameters
             GroupCount = 1
             For CurrentRow = _chartParams.First To _chartParams.Last
                 If ConditionChecker.TryAdvance(CurrentRow) Then
-                    IsAutoScale = IsValidRow(CurrentRow)
+                    IsAutoScale = ControlChartHelpers.RowInUse(CurrentRow, _chartParams)
                     If IsAutoScale Then
                         p = p + 1
                         If p > _chartParams.SubgroupSize Then
@@ -142,7 +142,7 @@ Partial Friend NotInheritable Class ChartParameters
         If _chartParams.SubgroupType = 0 Then
             For CurrentRow = _chartParams.First To _chartParams.Last
                 If ConditionChecker.TryAdvance(CurrentRow) Then
-                    IsAutoScale = IsValidRow(CurrentRow)
+                    IsAutoScale = ControlChartHelpers.RowInUse(CurrentRow, _chartParams)
                     If IsAutoScale Then
                         If IsCentered Then
                             cur.Row = CurrentRow
@@ -222,7 +222,7 @@ Partial Friend NotInheritable Class ChartParameters
             SubgrRow = 0
             For CurrentRow = _chartParams.First To _chartParams.Last
                 If ConditionChecker.TryAdvance(CurrentRow) Then
-                    IsAutoScale = IsValidRow(CurrentRow)
+                    IsAutoScale = ControlChartHelpers.RowInUse(CurrentRow, _chartParams)
                     If IsAutoScale Then
                         SubgrRow = SubgrRow + 1
 

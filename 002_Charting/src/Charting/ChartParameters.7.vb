@@ -12,13 +12,13 @@ Partial Friend NotInheritable Class ChartParameters
                 AppHelpers.Tick()
                 RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & ColorIndex)
             End If
-            ExportHelpers.StoreCell(XbarCharts(ColorIndex).xbar, 1, 1, XbarCharts(ColorIndex).Row, ClassBoundaries, ContingencyTable)
+            ExportHelpers.StoreResultValue(XbarCharts(ColorIndex).xbar, 1, 1, XbarCharts(ColorIndex).Row, ClassBoundaries, ContingencyTable)
             ' Column 2 holds the range when RangeChart is 0 and the standard deviation otherwise.
             If _chartParams.RangeChart = 0 Then
-                ExportHelpers.StoreCell(XbarCharts(ColorIndex).Range, 2, 1, XbarCharts(ColorIndex).Row, ClassBoundaries, ContingencyTable)
+                ExportHelpers.StoreResultValue(XbarCharts(ColorIndex).Range, 2, 1, XbarCharts(ColorIndex).Row, ClassBoundaries, ContingencyTable)
 
             Else
-                ExportHelpers.StoreCell(XbarCharts(ColorIndex).StandardDeviation, 2, 1, XbarCharts(ColorIndex).Row, ClassBoundaries, ContingencyTable)
+                ExportHelpers.StoreResultValue(XbarCharts(ColorIndex).StandardDeviation, 2, 1, XbarCharts(ColorIndex).Row, ClassBoundaries, ContingencyTable)
 
             End If
         Next

@@ -11,8 +11,8 @@ Namespace Charting
 
             Dim irow As Integer, idum As Integer, ngf As Integer
 
-            SetRowRange(Parameters.RowStop, Parameters.CalcRows)
-            SetRowRange(Parameters.RowStop, Parameters.ChartRows)
+            ControlChartHelpers.ComputeRowRange(Parameters.RowStop, Parameters.CalcRows)
+            ControlChartHelpers.ComputeRowRange(Parameters.RowStop, Parameters.ChartRows)
 
             ' First and Last span both the calculation rows and the charted rows, so one pass over
             ' the data covers both.
@@ -342,7 +342,7 @@ Namespace Charting
                     ' A row must pass both the condition check and the selection before its values
                     ' are read.
                     If ConditionChecker.TryAdvance(CurrentRow) Then
-                        RowIncluded = IsRowSelected(CurrentRow)
+                        RowIncluded = ControlChartHelpers.RowInUse(CurrentRow, Parameters)
                         If RowIncluded Then
                             ExportHelpers.ApplyRowValues(CurrentRow, LabelVarIndex, _valueTypesPrimary, _objectSlots, _subgroupCount)
                             If _subgroupCount <> 0 Then

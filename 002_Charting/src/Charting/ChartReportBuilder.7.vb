@@ -14,12 +14,12 @@ Namespace Charting
                 End If
 
                 'Set xbar(i)
-                ExportHelpers.ComputeRowStatistic(Bars(XbarIndex).xbar, 1, 1, Bars(XbarIndex).Row, RowFlags, RunTable)
+                ExportHelpers.StoreResultValue(Bars(XbarIndex).xbar, 1, 1, Bars(XbarIndex).Row, RowFlags, RunTable)
 
                 If Parameters.RangeChart = 0 Then
-                    ExportHelpers.ComputeRowStatistic(Bars(XbarIndex).Range, 2, 1, Bars(XbarIndex).Row, RowFlags, RunTable)
+                    ExportHelpers.StoreResultValue(Bars(XbarIndex).Range, 2, 1, Bars(XbarIndex).Row, RowFlags, RunTable)
                 Else
-                    ExportHelpers.ComputeRowStatistic(Bars(XbarIndex).StandardDeviation, 2, 1, Bars(XbarIndex).Row, RowFlags, RunTable)
+                    ExportHelpers.StoreResultValue(Bars(XbarIndex).StandardDeviation, 2, 1, Bars(XbarIndex).Row, RowFlags, RunTable)
                 End If
             Next 'XbarIndex
         End Sub

@@ -14,8 +14,8 @@ Namespace Charting
             Dim obsIndex As Integer
             Dim boundary As Integer
 
-            SetRowStops(_chartParams.RowStop, _chartParams.CalcRows)
-            SetRowStops(_chartParams.RowStop, _chartParams.ChartRows)
+            ControlChartHelpers.ComputeRowRange(_chartParams.RowStop, _chartParams.CalcRows)
+            ControlChartHelpers.ComputeRowRange(_chartParams.RowStop, _chartParams.ChartRows)
 
             ' The working span covers both calculation and charted rows, so data is read for
             ' whichever reaches further.
@@ -385,7 +385,7 @@ Namespace Charting
                     End If
                     ' A row is read only when TryAdvance accepts it and EvaluateRow returns True.
                     If ConditionChecker.TryAdvance(DegreesOfFreedom) Then
-                        IsVisible = EvaluateRow(DegreesOfFreedom)
+                        IsVisible = ControlChartHelpers.RowInUse(DegreesOfFreedom, _chartParams)
                         If IsVisible Then
                             ExportHelpers.ApplyRowValues(DegreesOfFreedom, MaxCount, valueRecords, Attributes, CopyCount)
                             'If there is a label variable, discard data in missing rows if they are missing

@@ -25,9 +25,9 @@ Partial Friend NotInheritable Class ChartReportBuilder3
                 RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & ChartType)
             End If
 
-            Call ExportHelpers.concat(_xbarRecords(ChartType).xbar, 1, 1, _xbarRecords(ChartType).Row, Frequencies, Indices)
+            Call ExportHelpers.StoreResultValue(_xbarRecords(ChartType).xbar, 1, 1, _xbarRecords(ChartType).Row, Frequencies, Indices)
             ' Column 2 holds ranges when RangeChart is 0, and standard deviations otherwise.
-            If _chartParams.RangeChart = 0 Then Call ExportHelpers.concat(_xbarRecords(ChartType).Range, 2, 1, _xbarRecords(ChartType).Row, Frequencies, Indices) Else Call ExportHelpers.concat(_xbarRecords(ChartType).StandardDeviation, 2, 1, _xbarRecords(ChartType).Row, Frequencies, Indices)
+            If _chartParams.RangeChart = 0 Then Call ExportHelpers.StoreResultValue(_xbarRecords(ChartType).Range, 2, 1, _xbarRecords(ChartType).Row, Frequencies, Indices) Else Call ExportHelpers.StoreResultValue(_xbarRecords(ChartType).StandardDeviation, 2, 1, _xbarRecords(ChartType).Row, Frequencies, Indices)
         Next
 
     End Sub

@@ -26,7 +26,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
             For DegreesOfFreedom = _chartParams.First To _chartParams.Last
                 If ConditionChecker.TryAdvance(DegreesOfFreedom) Then
 
-                    IsVisible = IsRowSelected(DegreesOfFreedom)
+                    IsVisible = ControlChartHelpers.RowInUse(DegreesOfFreedom, _chartParams)
                     If IsVisible Then
                         If IsEnabled Then  'First keyed observation
                             subgroupCounter = 1 'Current subgroup counter
@@ -72,7 +72,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
             For DegreesOfFreedom = _chartParams.First To _chartParams.Last
                 If ConditionChecker.TryAdvance(DegreesOfFreedom) Then
-                    IsVisible = IsRowSelected(DegreesOfFreedom)
+                    IsVisible = ControlChartHelpers.RowInUse(DegreesOfFreedom, _chartParams)
                     If IsVisible Then
                         subgroupCounter = subgroupCounter + 1
 
@@ -141,7 +141,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
         If _chartParams.SubgroupType = 0 Then  'balanced subgroups
             For DegreesOfFreedom = _chartParams.First To _chartParams.Last
                 If ConditionChecker.TryAdvance(DegreesOfFreedom) Then
-                    IsVisible = IsRowSelected(DegreesOfFreedom)
+                    IsVisible = ControlChartHelpers.RowInUse(DegreesOfFreedom, _chartParams)
                     If IsVisible Then
                         If IsEnabled Then         'First keyed observation
                             keyValue.Row = DegreesOfFreedom
@@ -232,7 +232,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
             For DegreesOfFreedom = _chartParams.First To _chartParams.Last
                 If ConditionChecker.TryAdvance(DegreesOfFreedom) Then
-                    IsVisible = IsRowSelected(DegreesOfFreedom)
+                    IsVisible = ControlChartHelpers.RowInUse(DegreesOfFreedom, _chartParams)
                     If IsVisible Then
                         position = position + 1
 

@@ -86,12 +86,12 @@ Partial Friend NotInheritable Class ControlChartBuilder
                 AppHelpers.Tick()
                 RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(Cycle))
             End If
-            ExportHelpers.InputVarGbl(_points(Cycle).xbar, 1, 1, _points(Cycle).Row, PivotIndices, GridIndices)
+            ExportHelpers.StoreResultValue(_points(Cycle).xbar, 1, 1, _points(Cycle).Row, PivotIndices, GridIndices)
             ' Column 2 takes the range when RangeChart is 0, otherwise the standard deviation.
             If _parameters.RangeChart = 0 Then
-                ExportHelpers.InputVarGbl(_points(Cycle).Range, 2, 1, _points(Cycle).Row, PivotIndices, GridIndices)
+                ExportHelpers.StoreResultValue(_points(Cycle).Range, 2, 1, _points(Cycle).Row, PivotIndices, GridIndices)
             Else
-                ExportHelpers.InputVarGbl(_points(Cycle).StandardDeviation, 2, 1, _points(Cycle).Row, PivotIndices, GridIndices)
+                ExportHelpers.StoreResultValue(_points(Cycle).StandardDeviation, 2, 1, _points(Cycle).Row, PivotIndices, GridIndices)
             End If
         Next Cycle
     End Sub

@@ -4,8 +4,8 @@ Partial Friend NotInheritable Class ControlChartBuilder
 
 
     Private Sub BuildChartData()
-        SetUpSegments(_parameters.RowStop, _parameters.CalcRows)
-        SetUpSegments(_parameters.RowStop, _parameters.ChartRows)
+        ControlChartHelpers.ComputeRowRange(_parameters.RowStop, _parameters.CalcRows)
+        ControlChartHelpers.ComputeRowRange(_parameters.RowStop, _parameters.ChartRows)
 
         _parameters.First = _parameters.CalcRows.First
         _parameters.Last = _parameters.CalcRows.Last
@@ -336,7 +336,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
 
                 '  Create the Subgroup
                 If ConditionChecker.TryAdvance(Repeats) = True Then
-                    IsVisible = IsRowValid(Repeats)
+                    IsVisible = ControlChartHelpers.RowInUse(Repeats, _parameters)
                     If IsVisible = True Then
                         ExportHelpers.ApplyRowValues(Repeats, Gap, SampleValues, Extras, Flags)
                         'Flags currently equals the Total Number of Missing Values in This Row 

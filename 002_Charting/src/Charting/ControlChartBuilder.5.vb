@@ -24,7 +24,7 @@ Private Sub ComputeSubgroupSizes()
         ' Reserved 3 and SubgroupSize 2.
         For Repeats = _parameters.First To _parameters.Last
             If ConditionChecker.TryAdvance(Repeats) Then
-                IsVisible = GoodRow(Repeats)
+                IsVisible = ControlChartHelpers.RowInUse(Repeats, _parameters)
                 If IsVisible Then
                     If IsLocked Then
                         SubN = 1
@@ -68,7 +68,7 @@ Private Sub ComputeSubgroupSizes()
         Reserved = 1
         For Repeats = _parameters.First To _parameters.Last
             If ConditionChecker.TryAdvance(Repeats) Then
-                IsVisible = GoodRow(Repeats)
+                IsVisible = ControlChartHelpers.RowInUse(Repeats, _parameters)
                 If IsVisible Then
                     SubN = SubN + 1
                     ' With SubgroupSize 5, twelve visible rows give Reserved 3, and the last
@@ -136,7 +136,7 @@ Private Sub FillSubgroupTable()
         For Repeats = _parameters.First To _parameters.Last
             If ConditionChecker.TryAdvance(Repeats) Then
                 'Valid row. Determine if it passed the tests
-                IsVisible = GoodRow(Repeats)
+                IsVisible = ControlChartHelpers.RowInUse(Repeats, _parameters)
                 If IsVisible Then
                     ' If first time through, initialize
                     If IsLocked Then
@@ -227,7 +227,7 @@ Private Sub FillSubgroupTable()
         VarCount = 0
         For Repeats = _parameters.First To _parameters.Last
             If ConditionChecker.TryAdvance(Repeats) Then
-                IsVisible = GoodRow(Repeats)
+                IsVisible = ControlChartHelpers.RowInUse(Repeats, _parameters)
                 If IsVisible Then
                     VarCount = VarCount + 1
                     'First time

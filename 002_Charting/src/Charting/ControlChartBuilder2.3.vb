@@ -15,9 +15,9 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 		
 		' Both row sets are parsed from the same RowStop. First and Last become the span covering
 		' both.
-		Call ParseRowStop(_barParams.RowStop, _barParams.CalcRows)
+		Call ControlChartHelpers.ComputeRowRange(_barParams.RowStop, _barParams.CalcRows)
 		
-		Call ParseRowStop(_barParams.RowStop, _barParams.ChartRows)
+		Call ControlChartHelpers.ComputeRowRange(_barParams.RowStop, _barParams.ChartRows)
 		
 		_barParams.First = _barParams.CalcRows.First
 		_barParams.Last = _barParams.CalcRows.Last
@@ -385,7 +385,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 				End If
 				
 				If ConditionChecker.TryAdvance(_decimalIndex) Then
-					_isDirty = IsNumericRow(_decimalIndex)
+					_isDirty = ControlChartHelpers.RowInUse(_decimalIndex, _barParams)
 					If _isDirty Then
                         Call ExportHelpers.ApplyRowValues(_decimalIndex, _anchorCol, _valueSetA, _rowValues, _binCount)
                         ' The label and point-label cells are removed from the missing count for

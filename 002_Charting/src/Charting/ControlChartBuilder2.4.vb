@@ -34,7 +34,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 			For _decimalIndex = _barParams.First To _barParams.Last
 				
 				If ConditionChecker.TryAdvance(_decimalIndex) Then
-					_isDirty = VarRowOK(_decimalIndex)
+					_isDirty = ControlChartHelpers.RowInUse(_decimalIndex, _barParams)
 					If _isDirty Then
 						If _isFirstRow Then
 							
@@ -89,7 +89,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 			For _decimalIndex = _barParams.First To _barParams.Last
 				
 				If ConditionChecker.TryAdvance(_decimalIndex) Then
-					_isDirty = VarRowOK(_decimalIndex)
+					_isDirty = ControlChartHelpers.RowInUse(_decimalIndex, _barParams)
 					If _isDirty Then
 						GroupSize = GroupSize + 1
 						If GroupSize > _barParams.SubgroupSize Then
@@ -153,7 +153,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 			For _decimalIndex = _barParams.First To _barParams.Last
 				
 				If ConditionChecker.TryAdvance(_decimalIndex) Then
-					_isDirty = VarRowOK(_decimalIndex)
+					_isDirty = ControlChartHelpers.RowInUse(_decimalIndex, _barParams)
 					If _isDirty Then
 						If _isFirstRow Then
 							T_Packet.Row = _decimalIndex
@@ -233,7 +233,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 			For _decimalIndex = _barParams.First To _barParams.Last
 				
 				If ConditionChecker.TryAdvance(_decimalIndex) Then
-					_isDirty = VarRowOK(_decimalIndex)
+					_isDirty = ControlChartHelpers.RowInUse(_decimalIndex, _barParams)
 					If _isDirty Then
 						CGrpPtr = CGrpPtr + 1
 						' The first subgroup takes its labels from its first row. Each later

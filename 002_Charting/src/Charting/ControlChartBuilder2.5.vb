@@ -19,12 +19,12 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 				AppHelpers.Tick()
 				RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(268331) & _loopIndex)
 			End If
-			Call ExportHelpers.Format13(_points(_loopIndex).xbar, 1, 1, _points(_loopIndex).Row, _resultCodes, _pairIndices)
+			Call ExportHelpers.StoreResultValue(_points(_loopIndex).xbar, 1, 1, _points(_loopIndex).Row, _resultCodes, _pairIndices)
 			' Column 2 takes the range when RangeChart is 0, otherwise the standard deviation.
 			If _barParams.RangeChart = 0 Then
-				Call ExportHelpers.Format13(_points(_loopIndex).Range, 2, 1, _points(_loopIndex).Row, _resultCodes, _pairIndices)
+				Call ExportHelpers.StoreResultValue(_points(_loopIndex).Range, 2, 1, _points(_loopIndex).Row, _resultCodes, _pairIndices)
 			Else
-				Call ExportHelpers.Format13(_points(_loopIndex).StandardDeviation, 2, 1, _points(_loopIndex).Row, _resultCodes, _pairIndices)
+				Call ExportHelpers.StoreResultValue(_points(_loopIndex).StandardDeviation, 2, 1, _points(_loopIndex).Row, _resultCodes, _pairIndices)
 			End If
 		Next _loopIndex
 	End Sub

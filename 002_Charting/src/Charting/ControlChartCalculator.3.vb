@@ -3,8 +3,8 @@ Namespace Charting
 Partial Friend NotInheritable Class ControlChartCalculator
 
     Private Sub Build2()
-        LimitRows(_chartParams.RowStop, _chartParams.CalcRows)
-        LimitRows(_chartParams.RowStop, _chartParams.ChartRows)
+        ControlChartHelpers.ComputeRowRange(_chartParams.RowStop, _chartParams.CalcRows)
+        ControlChartHelpers.ComputeRowRange(_chartParams.RowStop, _chartParams.ChartRows)
         _chartParams.First = _chartParams.CalcRows.First
         _chartParams.Last = _chartParams.CalcRows.Last
         ' First and Last are widened to cover both the calculation rows and the chart rows, so
@@ -297,7 +297,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
                     RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(268331) & Row)
                 End If
                 If ConditionChecker.TryAdvance(Row) = True Then
-                    IsVisible = IsRowSelected(Row)
+                    IsVisible = ControlChartHelpers.RowInUse(Row, _chartParams)
                     If IsVisible = True Then
                         ExportHelpers.ApplyRowValues(Row, Maximum, Inputs, Arguments, Sequence)
                         If Sequence <> 0 Then

@@ -30,7 +30,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
             _chartParams.SubgroupSize = 0
             For Row = _chartParams.First To _chartParams.Last 'Loop through all rows
                 If ConditionChecker.TryAdvance(Row) Then 'Row is in range of interest
-                    IsVisible = IncludeRow(Row)
+                    IsVisible = ControlChartHelpers.RowInUse(Row, _chartParams)
                     If IsVisible Then 'Row meets user exclusion requirements
                         If IsEnabled Then
                             Size = 1
@@ -72,7 +72,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
             Sample = 1
             For Row = _chartParams.First To _chartParams.Last 'Loop through all rows
                 If ConditionChecker.TryAdvance(Row) Then 'Row is in range of interest
-                    IsVisible = IncludeRow(Row)
+                    IsVisible = ControlChartHelpers.RowInUse(Row, _chartParams)
                     If IsVisible Then 'Row meets user exclusion requirements
                         Size = Size + 1
                         If Size > _chartParams.SubgroupSize Then
@@ -129,7 +129,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
                 ' Rows outside the range of interest are still recorded against the current group,
                 ' but excluded rows are not recorded at all.
                 If ConditionChecker.TryAdvance(Row) Then 'Row is in range of interest
-                    IsVisible = IncludeRow(Row)
+                    IsVisible = ControlChartHelpers.RowInUse(Row, _chartParams)
                     If IsVisible Then 'Row meets user exclusion requirements
                         If IsEnabled Then
                             Subgroup.Row = Row
@@ -216,7 +216,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
             CurrentSize = 0
             For Row = _chartParams.First To _chartParams.Last 'Loop through all rows
                 If ConditionChecker.TryAdvance(Row) Then 'Row is in range of interest
-                    IsVisible = IncludeRow(Row)
+                    IsVisible = ControlChartHelpers.RowInUse(Row, _chartParams)
                     If IsVisible Then 'Row meets user exclusion requirements
                         CurrentSize = CurrentSize + 1
                         'First time through

@@ -11,13 +11,13 @@ Partial Friend NotInheritable Class ControlChartCalculator
         For ScrollOffset = 1 To _chartParams.obscount
             ' A progress note is written every 1000 observations.
             If ScrollOffset Mod 1000 = 0 Then AppHelpers.Tick() : RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(268331) & ScrollOffset)
-            Call ExportHelpers.SPerfCalParam(_subgroups(ScrollOffset).xbar, 1, 1, _subgroups(ScrollOffset).Row, Pivots, Cells)
+            Call ExportHelpers.StoreResultValue(_subgroups(ScrollOffset).xbar, 1, 1, _subgroups(ScrollOffset).Row, Pivots, Cells)
             ' The second parameter series is the range when RangeChart is 0 and the standard
             ' deviation otherwise.
             If _chartParams.RangeChart = 0 Then
-                Call ExportHelpers.SPerfCalParam(_subgroups(ScrollOffset).Range, 2, 1, _subgroups(ScrollOffset).Row, Pivots, Cells)
+                Call ExportHelpers.StoreResultValue(_subgroups(ScrollOffset).Range, 2, 1, _subgroups(ScrollOffset).Row, Pivots, Cells)
             Else
-                Call ExportHelpers.SPerfCalParam(_subgroups(ScrollOffset).StandardDeviation, 2, 1, _subgroups(ScrollOffset).Row, Pivots, Cells)
+                Call ExportHelpers.StoreResultValue(_subgroups(ScrollOffset).StandardDeviation, 2, 1, _subgroups(ScrollOffset).Row, Pivots, Cells)
             End If
         Next
     End Sub

@@ -79,6 +79,41 @@ Namespace Charting
         End Sub
 
         ''' <summary>
+        ''' The same for a calculation or chart row range (RowRangeExtType): its keep and remove
+        ''' settings stay as they are.
+        ''' </summary>
+        Public Sub ComputeRowRange(ByRef nRows As Integer, ByRef RowRange As RowRangeExtType)
+            Dim r As New RowRangeType
+            r.Method = RowRange.Method
+            r.FirstRow = RowRange.FirstRow
+            r.LastRow = RowRange.LastRow
+            r.N = RowRange.N
+            r.rowList = RowRange.rowList
+            ComputeRowRange(nRows, r)
+            RowRange.First = r.First
+            RowRange.Last = r.Last
+            RowRange.NumSegments = r.NumSegments
+            RowRange.rFirst = r.rFirst
+            RowRange.RLast = r.RLast
+        End Sub
+
+        ''' <summary>
+        ''' True when row lies in a segment of the calculation rows or of the chart rows (set by
+        ''' ComputeRowRange): the rows between the segments of a row list are not read.
+        ''' </summary>
+        Public Function RowInUse(ByVal row As Integer, ByRef p As QCXbarParmsType) As Boolean
+            Return RowInSegments(row, p.CalcRows) OrElse RowInSegments(row, p.ChartRows)
+        End Function
+
+        Private Function RowInSegments(ByVal row As Integer, ByRef r As RowRangeExtType) As Boolean
+            If r.rFirst Is Nothing Then Return row >= r.First And row <= r.Last
+            For seg As Integer = 1 To r.NumSegments
+                If row >= r.rFirst(seg) And row <= r.RLast(seg) Then Return True
+            Next
+            Return False
+        End Function
+
+        ''' <summary>
         ''' Least-squares trend of the chosen statistic against Row for one segment: xbar (ChartType
         ''' 1), SSTotal (99), otherwise Range or StandardDeviation depending on RangeChart. For
         ''' example, rows 1,2,3 with values 2,4,6 give mean row 2, mean value 4, sxx 2, sxy 4, so
