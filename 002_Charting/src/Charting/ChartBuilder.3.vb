@@ -291,7 +291,7 @@ Partial Friend NotInheritable Class ChartBuilder
 				' Rows outside the active subset are skipped before their values are read.
 				If ConditionChecker.TryAdvance(_currentRow) Then
 
-					_isEnabled = EvaluateSubsets(_currentRow)
+					_isEnabled = ControlChartHelpers.RowInUse(_currentRow, _chartParams)
 					If _isEnabled Then
 						ExportHelpers.ApplyRowValues(_currentRow, _labelVarIndex, _valuesA, _rawValues, _markerShape)
 						If _markerShape <> 0 Then

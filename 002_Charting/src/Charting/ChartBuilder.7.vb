@@ -192,7 +192,7 @@ Friend NotInheritable Partial Class ChartBuilder
 
                 If Index = System.Math.Abs(RuleFlags(_pointIndex).Segment) Then
 
-                    ApplySegmentStatistics(Index, _pointIndex, ColumnIndex, _chartParams, ReferenceCenters, Sigmas, Constants, Means, RuleFlags, _runFlags, _panelForm)
+                    ControlChartHelpers.EvaluateRunRules(Index, _pointIndex, ColumnIndex, _chartParams, ReferenceCenters, Sigmas, Constants, Means, RuleFlags, _runFlags, _panelForm)
 
                     ' Only the lowest-numbered rule that applies is recorded for a point.
                     For _runIndex = 1 To _rulerIndex

@@ -228,7 +228,7 @@ Partial Friend NotInheritable Class ChartData
                     '
                     '            Find exceptions for points in limits for first set of limits.
                     '
-                    CheckPointExceptions(_chartIndex2, _pointIndex, _chartType, _parameters, _centerMatrix, _crossTabulation, _controlLimits, _altCenterMatrix, _subgroups, _runFlags, _panel)
+                    ControlChartHelpers.EvaluateRunRules(_chartIndex2, _pointIndex, _chartType, _parameters, _centerMatrix, _crossTabulation, _controlLimits, _altCenterMatrix, _subgroups, _runFlags, _panel)
 
                     ' The lowest-numbered rule that fired wins, and later flags for the same point
                     ' are ignored.

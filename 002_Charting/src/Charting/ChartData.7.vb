@@ -206,7 +206,7 @@ Namespace Charting
                             If _parameters.RangeChart = 0 Then
                                 _extraValues(3) = _subgroups(_pointIndex).Range
                             Else
-                                _extraValues(3) = _subgroups(_pointIndex).SD
+                                _extraValues(3) = _subgroups(_pointIndex).StandardDeviation
                             End If
 
                             _extraValues(4) = _pointCodes(_pointIndex)

@@ -213,7 +213,7 @@ Partial Friend NotInheritable Class ChartDataBuilder
                 If Index <> Abs(XbarTypes(_pointIndex).Segment) Then Continue For
 
                 'REM ****  Capture The Xbars Of Each State For Each State For C4 Etc.  *******
-                CaptureSegmentXbars(Index, _pointIndex, ColumnIndex, _parameters, CenterTable, SigmaTable, SubgroupTable, AltCenterTable, XbarTypes, _runFlags, _panel)
+                ControlChartHelpers.EvaluateRunRules(Index, _pointIndex, ColumnIndex, _parameters, CenterTable, SigmaTable, SubgroupTable, AltCenterTable, XbarTypes, _runFlags, _panel)
                 '
                 For _lineCount = 1 To _maxRuns
                     ' Only the lowest-numbered rule that fired is recorded for a subgroup.

@@ -342,7 +342,7 @@ Partial Friend NotInheritable Class ChartParameters
 					End With
 				End If
 				If ConditionChecker.TryAdvance(CurrentRow) Then
-					IsAutoScale = GetlowerSeg(CurrentRow)
+					IsAutoScale = ControlChartHelpers.RowInUse(CurrentRow, _chartParams)
 					If IsAutoScale Then	'get data for this row
 						ExportHelpers.ApplyRowValues(CurrentRow, ReplicationIndex, ValueEntries, ExtraValues, PrintDigits)
 						If PrintDigits <> 0 Then

@@ -198,10 +198,10 @@ Namespace Charting
             End If
           Else
             If _chartParams.PrimaryFlag = 0 Then
-              AxisLayoutModule.AddLimitLine(FontStyle, XbarCharts(FontStyle).SD, -1.7E+308, -1.7E+308, True, AllLines(1).Groups(1), XbarCharts(FontStyle).Rruns, GroupNames(FontStyle), VariableNames(FontStyle))
+              AxisLayoutModule.AddLimitLine(FontStyle, XbarCharts(FontStyle).StandardDeviation, -1.7E+308, -1.7E+308, True, AllLines(1).Groups(1), XbarCharts(FontStyle).Rruns, GroupNames(FontStyle), VariableNames(FontStyle))
             Else
-              AxisLayoutModule.AddLimitLine(FontStyle, XbarCharts(FontStyle).SD, -1.7E+308, -1.7E+308, XbarCharts(FontStyle).SD > _
-               XbarCharts(FontStyle).Rprilimits.Upper Or XbarCharts(FontStyle).SD < XbarCharts(FontStyle).Rprilimits.Lower, AllLines(1).Groups(1), XbarCharts(FontStyle).Rruns, GroupNames(FontStyle), VariableNames(FontStyle))
+              AxisLayoutModule.AddLimitLine(FontStyle, XbarCharts(FontStyle).StandardDeviation, -1.7E+308, -1.7E+308, XbarCharts(FontStyle).StandardDeviation > _
+               XbarCharts(FontStyle).Rprilimits.Upper Or XbarCharts(FontStyle).StandardDeviation < XbarCharts(FontStyle).Rprilimits.Lower, AllLines(1).Groups(1), XbarCharts(FontStyle).Rruns, GroupNames(FontStyle), VariableNames(FontStyle))
             End If
           End If
           If _chartParams.PrimaryFlag Then

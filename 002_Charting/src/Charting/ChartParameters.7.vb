@@ -181,7 +181,7 @@ Partial Friend NotInheritable Class ChartParameters
                 ' obscount.
                 If MinimumRows = Math.Abs(XbarCharts(FontStyle).Segment) Then
                     'Call routine to check zones, output text within the routine
-                    CheckZoneRules(MinimumRows, FontStyle, ReferenceCount, _chartParams, ResidualMatrix, _sigmaTable, CovarianceMatrix, _altMeanTable, XbarCharts, Ordering, _panel)
+                    ControlChartHelpers.EvaluateRunRules(MinimumRows, FontStyle, ReferenceCount, _chartParams, ResidualMatrix, _sigmaTable, CovarianceMatrix, _altMeanTable, XbarCharts, Ordering, _panel)
                     ' Ordering is scanned from rule 1 upward, and the first rule that fired is the
                     ' one recorded. When runs are off, only rule 1 is examined.
                     For SortKey = 1 To SectionCount

@@ -178,7 +178,7 @@ Namespace Charting
                     ' never checked.
                     If GroupIndex <> Math.Abs(Bars(CurrentIndex).Segment) Then Continue For
 
-                    CalcZonesAndRuns(GroupIndex, CurrentIndex, ColumnIndex, Parameters, _centerTable, SigmaTable, RangeFactors, AltMeanTable, Bars, RunFlags, Panel)
+                    ControlChartHelpers.EvaluateRunRules(GroupIndex, CurrentIndex, ColumnIndex, Parameters, _centerTable, SigmaTable, RangeFactors, AltMeanTable, Bars, RunFlags, Panel)
 
                     ' Only the lowest-numbered rule that fired is recorded on the bar.
                     For RunIndex = 1 To RunLimit

@@ -32,8 +32,8 @@ Namespace Charting
             End If
             'if formula input, add variables to spreadsheet
             If _chartParams.InputType = 0 Then
-                AddSpreadsheetColumns()
-                LoadSubgroupGrid()
+                GetSubgroupCounts()
+                BuildSubgroupData()
                 _chartParams.NumVars = _chartParams.SubgroupSize
             End If
 

@@ -179,7 +179,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
                 End If
                 ' Each pass over the points handles only the samples of one segment.
                 If _currentIndex = System.Math.Abs(_xbarRecords(_pointIndex).Segment) Then
-                    Call CalcMovingAverages(_currentIndex, _pointIndex, Capacity, _chartParams, Mesh, OffsetMatrix, Matrix, Transform, _xbarRecords, Permutation, _panel)
+                    Call ControlChartHelpers.EvaluateRunRules(_currentIndex, _pointIndex, Capacity, _chartParams, Mesh, OffsetMatrix, Matrix, Transform, _xbarRecords, Permutation, _panel)
 
                     ' Only the lowest-numbered test that fired is recorded.
                     For FontSize = 1 To TickIndex

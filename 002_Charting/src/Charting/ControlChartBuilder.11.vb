@@ -38,7 +38,7 @@ Namespace Charting
 
                     ' Check that the Run number is correct
                     If Phase = System.Math.Abs(_points(_pointIndex).Segment) Then
-                        Call ApplyRunRules(Phase, _pointIndex, Mode, _parameters, MeanTable, CorrelationMatrix, Matrix, Heatmap, _points, Codes, _panel)
+                        Call ControlChartHelpers.EvaluateRunRules(Phase, _pointIndex, Mode, _parameters, MeanTable, CorrelationMatrix, Matrix, Heatmap, _points, Codes, _panel)
 
                         ' Cycle Through the Rules
                         For LineIndex = 1 To GridStep

@@ -105,9 +105,9 @@ Namespace Charting
                         End If
                     Else
                         If (_parameters.PrimaryFlag = 0) Then
-                            Call AxisLayoutModule.AddLimitLine(_pointIndex, _points(_pointIndex).SD, -1.7E+308, -1.7E+308, True, PLines(1).Groups(1), _points(_pointIndex).Rruns, AxisLabels(_pointIndex), SeriesNames(_pointIndex))
+                            Call AxisLayoutModule.AddLimitLine(_pointIndex, _points(_pointIndex).StandardDeviation, -1.7E+308, -1.7E+308, True, PLines(1).Groups(1), _points(_pointIndex).Rruns, AxisLabels(_pointIndex), SeriesNames(_pointIndex))
                         Else
-                            Call AxisLayoutModule.AddLimitLine(_pointIndex, _points(_pointIndex).SD, -1.7E+308, -1.7E+308, _points(_pointIndex).SD > _points(_pointIndex).Rprilimits.Upper Or _points(_pointIndex).SD < _points(_pointIndex).Rprilimits.Lower, PLines(1).Groups(1), _points(_pointIndex).Rruns, AxisLabels(_pointIndex), SeriesNames(_pointIndex))
+                            Call AxisLayoutModule.AddLimitLine(_pointIndex, _points(_pointIndex).StandardDeviation, -1.7E+308, -1.7E+308, _points(_pointIndex).StandardDeviation > _points(_pointIndex).Rprilimits.Upper Or _points(_pointIndex).StandardDeviation < _points(_pointIndex).Rprilimits.Lower, PLines(1).Groups(1), _points(_pointIndex).Rruns, AxisLabels(_pointIndex), SeriesNames(_pointIndex))
                         End If
                     End If
                     If (_parameters.PrimaryFlag <> 0) Then

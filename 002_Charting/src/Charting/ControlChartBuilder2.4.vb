@@ -386,13 +386,13 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 				' With PrimaryFlag zero, the flag argument is always True. Otherwise it is True
 				' only when MA lies outside MaLimits.
 				If _barParams.PrimaryFlag = 0 Then
-					Call AxisLayoutModule.AddLimitLine(_currentRow, _points(_currentRow).MA, _
+					Call AxisLayoutModule.AddLimitLine(_currentRow, _points(_currentRow).MovingAverage, _
 					-1.7E+308, -1.7E+308, True, Plotvar(1).Groups(1), _points(_currentRow).Xruns, _
 					_names(_currentRow), _categories(_currentRow))
 				Else
-					Call AxisLayoutModule.AddLimitLine(_currentRow, _points(_currentRow).MA, _
+					Call AxisLayoutModule.AddLimitLine(_currentRow, _points(_currentRow).MovingAverage, _
 					-1.7E+308, -1.7E+308, _
-					(_points(_currentRow).MA > _points(_currentRow).MaLimits.Upper) Or (_points(_currentRow).MA < _points(_currentRow).MaLimits.Lower), _
+					(_points(_currentRow).MovingAverage > _points(_currentRow).MaLimits.Upper) Or (_points(_currentRow).MovingAverage < _points(_currentRow).MaLimits.Lower), _
 					Plotvar(1).Groups(1), _points(_currentRow).Xruns, _
 					_names(_currentRow), _categories(_currentRow))
 					

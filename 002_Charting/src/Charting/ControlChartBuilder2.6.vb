@@ -175,7 +175,7 @@ Namespace Charting
                     ' Math.Abs keeps points with a negative segment number in their segment.
                     ' Points with segment 0 or above _pointCount2 are never evaluated.
                     If _chartIndex = Math.Abs(_points(_currentRow).Segment) Then
-                        EvaluateRunRules(_chartIndex, _currentRow, _columnIndex, _barParams, _centerTable, _sampleSizes, _centerFactors, _altCenterTable, _points, _groupSizes, _panelForm)
+                        ControlChartHelpers.EvaluateRunRules(_chartIndex, _currentRow, _columnIndex, _barParams, _centerTable, _sampleSizes, _centerFactors, _altCenterTable, _points, _groupSizes, _panelForm)
                         ' The loop exits at the first nonzero slot, so the lowest-numbered rule
                         ' that fired is the only one recorded for the point.
                         For _dataRows = 1 To _minorTicks

@@ -156,7 +156,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
             For RenderHeight = 1 To _chartParams.obscount
                 If RenderHeight Mod 1000 = 0 Then AppHelpers.Tick() : RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(268331) & RenderHeight)
                 If RowIndex = Math.Abs(_subgroups(RenderHeight).Segment) Then
-                    Call getewmaobs(RowIndex, RenderHeight, ColumnIndex, _chartParams, MeanTable, Plane, CoefficientTable, SecondaryCoefficients, _subgroups, Sorted, _panelForm)
+                    Call ControlChartHelpers.EvaluateRunRules(RowIndex, RenderHeight, ColumnIndex, _chartParams, MeanTable, Plane, CoefficientTable, SecondaryCoefficients, _subgroups, Sorted, _panelForm)
                     ' The lowest-numbered rule with a nonzero result is recorded, and the rest are
                     ' not checked.
                     For PageNumber = 1 To Serial

@@ -214,7 +214,7 @@ Namespace Charting
         ''' counters and min/max bounds carry over between calls, so points must be evaluated in row
         ''' order.
         ''' </summary>
-        Public Sub EvaluateRunRules(ByRef seg As Integer, ByRef n As Integer, ByRef col As Integer, ByRef QcParm As QcParmsType, ByRef CenterLines(,) As Double, ByRef Sigmas(,) As Double, ByRef RangeCenters(,) As Double, ByRef SdCenters(,) As Double, ByRef Xbars() As Xbartype, ByRef SignalArray() As Integer, ByRef PanelFrm As PanelFrm)
+        Public Sub EvaluateRunRules(ByRef seg As Integer, ByRef n As Integer, ByRef col As Integer, ByRef QcParm As QCXbarParmsType, ByRef CenterLines(,) As Double, ByRef Sigmas(,) As Double, ByRef RangeCenters(,) As Double, ByRef SdCenters(,) As Double, ByRef Xbars() As Xbartype, ByRef SignalArray() As Integer, ByRef PanelFrm As PanelFrm)
             ReDim SignalArray(7)
             ' A point with no observations leaves every signal at 0 and skips the EWMA and
             ' moving-average updates.
