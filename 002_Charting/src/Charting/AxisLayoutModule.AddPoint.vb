@@ -3,7 +3,7 @@ Partial Module AxisLayoutModule
 
     ''' <summary>
     ''' The shorter forms the control-chart procedures add points with (AddPoint, AddLimitLine,
-    ''' QcCusumPlot, QCLineValsCharts, and AddDataPoint with fewer arguments): each stores through
+    ''' QcCusumPlot, QCLineValsCharts): each stores through
     ''' AddDataPoint, with -1.7E+308 (missing) for the values and False for the flags not given.
     ''' </summary>
     Friend Sub AddPoint(ByVal X As Double, ByVal Y As Double, ByRef PointArray As QCPlotPointArrayType)
@@ -17,18 +17,6 @@ Partial Module AxisLayoutModule
 
     Friend Sub AddPoint(ByVal X As Double, ByVal Y As Double, ByVal Lower As Double, ByVal Upper As Double, ByVal XYOutofControl As Boolean, ByRef PointArray As QCPlotPointArrayType, Optional ByVal RunsValue As Integer = 0, Optional ByVal RowLabel As String = "")
         AddDataPoint(X, Y, Lower, Upper, XYOutofControl, False, False, PointArray, RunsValue, RowLabel)
-    End Sub
-
-    Friend Sub AddDataPoint(ByVal X As Double, ByVal Y As Double, ByRef PointArray As QCPlotPointArrayType)
-        AddPoint(X, Y, PointArray)
-    End Sub
-
-    Friend Sub AddDataPoint(ByVal X As Double, ByVal Lower As Double, ByVal Upper As Double, ByRef PointArray As QCPlotPointArrayType)
-        AddPoint(X, Lower, Upper, PointArray)
-    End Sub
-
-    Friend Sub AddDataPoint(ByVal X As Double, ByVal Y As Double, ByVal Lower As Double, ByVal Upper As Double, ByVal XYOutofControl As Boolean, ByRef PointArray As QCPlotPointArrayType, Optional ByVal RunsValue As Integer = 0, Optional ByVal RowLabel As String = "")
-        AddPoint(X, Y, Lower, Upper, XYOutofControl, PointArray, RunsValue, RowLabel)
     End Sub
 
     ''' <summary>A plotted statistic with its run count, row label and data label.</summary>

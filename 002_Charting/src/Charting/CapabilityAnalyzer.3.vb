@@ -85,7 +85,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                     AppHelpers.Tick()
                     RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(874208) & row)
                 End If
-                ExportHelpers.FillSubgroupFlags(row, _chartParams.SubgroupSize, _cells, _flagArray, _rawValues, _pageWidth)
+                ExportHelpers.CollectMissingFlags(row, _chartParams.SubgroupSize, _cells, _flagArray, _rawValues, _pageWidth)
                 ' When the label cell is missing, one is taken off _pageWidth so the label does
                 ' not count as a missing measurement. The non-zero check keeps the count from
                 ' going below zero.

@@ -11,7 +11,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 		' is zeroed.
 		For _segmentIndex = 1 To _segmentCount2
 			If _chartParams.RangeChart = 0 Then
-				_d3Constant = _chartParams.D3Mc
+				_d3Constant = _chartParams.ThirdMeanConstant
 				_cursorX = _cursorY
 				_totalCount = MathHelper2.LookupSigmaFactor(_chartParams.mincount(_segmentIndex), _sigmaFactors)
 				_tickOffset = MathHelper2.LookupValueFactor(_chartParams.mincount(_segmentIndex), _valuesArray)
@@ -25,7 +25,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 				_varianceSum = _thresholdLow
 			Else
 				_yAxisMax = _plotLeft
-				_barWidth = _chartParams.F1Mc
+				_barWidth = _chartParams.FirstMeanConstant
 				_plotRight = MathHelper2.ComputeF1Factor(_chartParams.mincount(_segmentIndex))
 				_barHeight = MathHelper2.LookupScaledFactor(_chartParams.mincount(_segmentIndex), _plotRight)
 				_countCorrection = MathHelper.ScaleValue(_yAxisMax, _plotRight)

@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class ChartBuilder
 		' An empty or single-row span cannot yield limits, so the method stops with an error
 		' message.
 		If _chartParams.Last <= _chartParams.First Then
-			errorMessage = messages(116) 'Insufficient data in range
+			_captionText = messages(116) 'Insufficient data in range
 			Exit Sub
 		End If
 
@@ -479,7 +479,7 @@ Partial Friend NotInheritable Class ChartBuilder
 		AppHelpers.Tick()
 		' Stop when no subgroup had any value.
 		If _chartParams.MaxCount <= 0 Or _chartParams.obscount < 1 Then
-			errorMessage = messages(117)
+			_captionText = messages(117)
 			Exit Sub
 		End If
 

@@ -20,7 +20,7 @@ Namespace Charting
                 Parameters.SubgroupSize = 0
                 For CurrentRow = Parameters.First To Parameters.Last
                     If ConditionChecker.TryAdvance(CurrentRow) Then
-                        RowIncluded = filter(CurrentRow)
+                        RowIncluded = ControlChartHelpers.RowInUse(CurrentRow, Parameters)
                         If RowIncluded Then
                             If IsFirstRow Then
                                 Cnt = 1
@@ -65,7 +65,7 @@ Namespace Charting
                 GroupCount = 1
                 For CurrentRow = Parameters.First To Parameters.Last
                     If ConditionChecker.TryAdvance(CurrentRow) Then
-                        RowIncluded = filter(CurrentRow)
+                        RowIncluded = ControlChartHelpers.RowInUse(CurrentRow, Parameters)
                         If RowIncluded Then
                             Cnt += 1
                             ' Once a subgroup holds SubgroupSize values, the next row starts a new
@@ -124,7 +124,7 @@ Namespace Charting
             If Parameters.SubgroupType = 0 Then
                 For CurrentRow = Parameters.First To Parameters.Last
                     If ConditionChecker.TryAdvance(CurrentRow) Then
-                        RowIncluded = filter(CurrentRow)
+                        RowIncluded = ControlChartHelpers.RowInUse(CurrentRow, Parameters)
                         If RowIncluded Then
                             If IsFirstRow Then
                                 SusbVal.Row = CurrentRow
@@ -205,7 +205,7 @@ Namespace Charting
                 CntSave = 0
                 For CurrentRow = Parameters.First To Parameters.Last
                     If ConditionChecker.TryAdvance(CurrentRow) Then
-                        RowIncluded = filter(CurrentRow)
+                        RowIncluded = ControlChartHelpers.RowInUse(CurrentRow, Parameters)
                         If RowIncluded Then
                             CntSave = CntSave + 1
                             ' Labels for subgroup 1 are set here because the branch below only

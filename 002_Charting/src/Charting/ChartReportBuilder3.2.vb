@@ -28,9 +28,9 @@ Partial Friend NotInheritable Class ChartReportBuilder3
                     If _chartParams.CalcRows.RowKeepMethod = 0 Then
                         ' The subtitle spans the whole chart range (ChartRows), while the loop
                         ' footnotes use each part's own CalcRows range.
-                        Subtitle = Morfix.Rows & _chartParams.ChartRows.First & " To " & _chartParams.ChartRows.Last
+                        Subtitle = StringTable2.GetText(874177) & _chartParams.ChartRows.First & " To " & _chartParams.ChartRows.Last
                     Else
-                        Subtitle = Morfix.Rows & _chartParams.ChartRows.First & " To " & _chartParams.ChartRows.Last & Caption
+                        Subtitle = StringTable2.GetText(874177) & _chartParams.ChartRows.First & " To " & _chartParams.ChartRows.Last & Caption
                     End If
                 Else
                     Subtitle = Caption
@@ -47,14 +47,14 @@ Partial Friend NotInheritable Class ChartReportBuilder3
             If IterationCount = 1 Then
                 If _chartParams.InputType = 1 Then
                     If _chartParams.CalcRows.RowKeepMethod = 0 Then
-                        ' For example, rFirst = 5 and RLast = 20 give Morfix.Rows & "5 To 20".
-                        Footnote = Morfix.Rows & _chartParams.CalcRows.rFirst(_currentIndex) & " To " & _chartParams.CalcRows.RLast(_currentIndex)
+                        ' For example, rFirst = 5 and RLast = 20 give the rows text and "5 To 20".
+                        Footnote = StringTable2.GetText(874177) & _chartParams.CalcRows.rFirst(_currentIndex) & " To " & _chartParams.CalcRows.RLast(_currentIndex)
                     Else
-                        Footnote = Morfix.Rows & _chartParams.CalcRows.rFirst(_currentIndex) & " To " & _chartParams.CalcRows.RLast(_currentIndex) & Caption
+                        Footnote = StringTable2.GetText(874177) & _chartParams.CalcRows.rFirst(_currentIndex) & " To " & _chartParams.CalcRows.RLast(_currentIndex) & Caption
                     End If
                 ElseIf _chartParams.StageType = 1 Then
-                    ' Each part is labelled by its index, so part 3 ends in Morfix.Xbar & "3".
-                    Footnote = Caption & Morfix.Xbar & _currentIndex
+                    ' Each part is labelled by its index, so part 3 ends in its part text and "3".
+                    Footnote = Caption & StringTable2.GetText(820110) & _currentIndex
                 Else
                     Footnote = Caption
                 End If
@@ -67,12 +67,12 @@ Partial Friend NotInheritable Class ChartReportBuilder3
             If IterationCount = 2 Then
                 If _chartParams.InputType = 1 Then
                     If _chartParams.CalcRows.RowKeepMethod = 0 Then
-                        Footnote = Morfix.Rows & _chartParams.CalcRows.rFirst(_currentIndex) & " To " & _chartParams.CalcRows.RLast(_currentIndex)
+                        Footnote = StringTable2.GetText(874177) & _chartParams.CalcRows.rFirst(_currentIndex) & " To " & _chartParams.CalcRows.RLast(_currentIndex)
                     Else
-                        Footnote = Morfix.Rows & _chartParams.CalcRows.rFirst(_currentIndex) & " To " & _chartParams.CalcRows.RLast(_currentIndex) & Caption
+                        Footnote = StringTable2.GetText(874177) & _chartParams.CalcRows.rFirst(_currentIndex) & " To " & _chartParams.CalcRows.RLast(_currentIndex) & Caption
                     End If
                 ElseIf _chartParams.StageType = 1 Then
-                    Footnote = Caption & Morfix.Xbar & _currentIndex
+                    Footnote = Caption & StringTable2.GetText(820110) & _currentIndex
                 Else
                     Footnote = Caption
                 End If

@@ -29,35 +29,35 @@ Partial Friend NotInheritable Class ControlChartBuilder
         ReportPrinter.ApplyTabsToSelection(_rulers(3), Header)
 
         'Print the Horizontal Data axis titles
-        ReportPrinter.WriteCell(_messages(50), 0, CapabilityData.cl3Lower(Phase), SampleSize, CapabilityData.Mean(Phase), SampleSize, CapabilityData.cl3upper(Phase), SampleSize, Header)
-        ReportPrinter.WriteCell(_messages(75), 0, CapabilityData.cl4lower(Phase), SampleSize, CapabilityData.Mean(Phase), SampleSize, CapabilityData.cl4upper(Phase), SampleSize, Header)
+        ReportPrinter.WriteCell(_messages(50), 0, _parameters.cl3Lower(Phase), SampleSize, _parameters.Mean(Phase), SampleSize, _parameters.cl3upper(Phase), SampleSize, Header)
+        ReportPrinter.WriteCell(_messages(75), 0, _parameters.cl4lower(Phase), SampleSize, _parameters.Mean(Phase), SampleSize, _parameters.cl4upper(Phase), SampleSize, Header)
 
         ' ReDim drops earlier values, so a limit whose flag is not -1 keeps the array's default.
         ReDim Cells(6)
-        If CapabilityData.LowerSpecFlag = -1 Then Cells(1) = CapabilityData.LowerSpec
-        If CapabilityData.TargetFlag = -1 Then Cells(2) = CapabilityData.Target
-        If CapabilityData.UpperSpecFlag = -1 Then Cells(3) = CapabilityData.UpperSpec
+        If _parameters.LowerSpecFlag = -1 Then Cells(1) = _parameters.LowerSpec
+        If _parameters.TargetFlag = -1 Then Cells(2) = _parameters.Target
+        If _parameters.UpperSpecFlag = -1 Then Cells(3) = _parameters.UpperSpec
 
         ReportPrinter.WriteCell(_messages(40), 0, Cells(1), SampleSize, Cells(2), SampleSize, Cells(3), SampleSize, Header)
 
 
         'Print the Data rows
 
-        ReportPrinter.WriteCell(_messages(41), 0, FormatHelpers.FormatNumber(CapabilityData.zlower(Phase), ResourceStrings.GetString(802553)), SampleSize, FormatHelpers.FormatNumber(CapabilityData.ztarget(Phase), ResourceStrings.GetString(802553)), SampleSize, FormatHelpers.FormatNumber(CapabilityData.zupper(Phase), ResourceStrings.GetString(802553)), SampleSize, Header)
+        ReportPrinter.WriteCell(_messages(41), 0, FormatHelpers.FormatNumber(_parameters.zlower(Phase), ResourceStrings.GetString(802553)), SampleSize, FormatHelpers.FormatNumber(_parameters.ztarget(Phase), ResourceStrings.GetString(802553)), SampleSize, FormatHelpers.FormatNumber(_parameters.zupper(Phase), ResourceStrings.GetString(802553)), SampleSize, Header)
 
-        ReportPrinter.WriteCell(_messages(42), 0, FormatHelpers.FormatNumber(CapabilityData.PercentLower(Phase), ResourceStrings.GetString(802553)), SampleSize, "", 0, FormatHelpers.FormatNumber(CapabilityData.PercentUpper(Phase), ResourceStrings.GetString(802553)), SampleSize, Header)
-        ReportPrinter.WriteCell(_messages(43), 0, FormatHelpers.FormatNumber(CapabilityData.Cpk1(Phase), ResourceStrings.GetString(802553)), SampleSize, "", 0, FormatHelpers.FormatNumber(CapabilityData.Cpk2(Phase), ResourceStrings.GetString(802553)), SampleSize, Header)
-        ReportPrinter.WriteCell(_messages(44), 0, FormatHelpers.FormatNumber(CapabilityData.cpLower(Phase), ResourceStrings.GetString(802553)), SampleSize, FormatHelpers.FormatNumber(CapabilityData.Cp(Phase), ResourceStrings.GetString(802553)), SampleSize, FormatHelpers.FormatNumber(CapabilityData.cpUpper(Phase), ResourceStrings.GetString(802553)), SampleSize, Header)
+        ReportPrinter.WriteCell(_messages(42), 0, FormatHelpers.FormatNumber(_parameters.PrcntLs(Phase), ResourceStrings.GetString(802553)), SampleSize, "", 0, FormatHelpers.FormatNumber(_parameters.PrcntUs(Phase), ResourceStrings.GetString(802553)), SampleSize, Header)
+        ReportPrinter.WriteCell(_messages(43), 0, FormatHelpers.FormatNumber(_parameters.Cpk1(Phase), ResourceStrings.GetString(802553)), SampleSize, "", 0, FormatHelpers.FormatNumber(_parameters.Cpk2(Phase), ResourceStrings.GetString(802553)), SampleSize, Header)
+        ReportPrinter.WriteCell(_messages(44), 0, FormatHelpers.FormatNumber(_parameters.cpLower(Phase), ResourceStrings.GetString(802553)), SampleSize, FormatHelpers.FormatNumber(_parameters.CpValues(Phase), ResourceStrings.GetString(802553)), SampleSize, FormatHelpers.FormatNumber(_parameters.cpUpper(Phase), ResourceStrings.GetString(802553)), SampleSize, Header)
 
-        ReportPrinter.WriteCell(_messages(45), 0, FormatHelpers.FormatNumber(CapabilityData.cpkLower(Phase), ResourceStrings.GetString(802553)), SampleSize, FormatHelpers.FormatNumber(CapabilityData.Cpk(Phase), ResourceStrings.GetString(802553)), SampleSize, FormatHelpers.FormatNumber(CapabilityData.cpkUpper(Phase), ResourceStrings.GetString(802553)), SampleSize, Header)
+        ReportPrinter.WriteCell(_messages(45), 0, FormatHelpers.FormatNumber(_parameters.cpkLower(Phase), ResourceStrings.GetString(802553)), SampleSize, FormatHelpers.FormatNumber(_parameters.Cpk(Phase), ResourceStrings.GetString(802553)), SampleSize, FormatHelpers.FormatNumber(_parameters.cpkUpper(Phase), ResourceStrings.GetString(802553)), SampleSize, Header)
 
-        TitleText = _messages(38) & ResourceStrings.GetString(519221) & Format(CapabilityData.capcount(Phase), "")
+        TitleText = _messages(38) & ResourceStrings.GetString(519221) & Format(_parameters.capcount(Phase), "")
 
         ' With a nonzero SampleSize, Sigma is narrowed to Single before formatting.
         If SampleSize <> 0 Then
-            TitleText = TitleText & ResourceStrings.GetString(875207) & Format(CSng(CapabilityData.Sigma(Phase)), "")
+            TitleText = TitleText & ResourceStrings.GetString(875207) & Format(CSng(_parameters.Sigma(Phase)), "")
         Else
-            TitleText = TitleText & ResourceStrings.GetString(875207) & Format(CapabilityData.Sigma(Phase), "")
+            TitleText = TitleText & ResourceStrings.GetString(875207) & Format(_parameters.Sigma(Phase), "")
 
         End If
 
@@ -105,7 +105,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
         PointCount = 0
 
         ' A capcount of zero skips every division by it and leaves the total at zero.
-        If CapabilityData.capcount(Phase) > 0 Then
+        If _parameters.capcount(Phase) > 0 Then
 
             ' Seven bins: an open lower tail, five middle bins and an open upper tail, with edges
             ' at Mean plus z times Sigma. With Mean 10 and Sigma 2, the tails split at 5 and 15.
@@ -115,12 +115,12 @@ Partial Friend NotInheritable Class ControlChartBuilder
                 ' only its upper edge and the last row only its lower edge.
                 ReDim Cells(9)
                 If Bucket = 2 Then  'First row.
-                    BinBoundary = -2.5 * CapabilityData.Sigma(Phase) + CapabilityData.Mean(Phase)
+                    BinBoundary = -2.5 * _parameters.Sigma(Phase) + _parameters.Mean(Phase)
                     Kurtosis = MathHelper2.Fmtzlong(-2.5)
                     Cells(2) = BinBoundary
 
                 ElseIf Bucket = 8 Then 'Last row.
-                    BinBoundary = 2.5 * CapabilityData.Sigma(Phase) + CapabilityData.Mean(Phase)
+                    BinBoundary = 2.5 * _parameters.Sigma(Phase) + _parameters.Mean(Phase)
                     Kurtosis = 1 - MathHelper2.Fmtzlong(2.5)
                     Cells(1) = BinBoundary
 
@@ -132,25 +132,25 @@ Partial Friend NotInheritable Class ControlChartBuilder
                     Eccentricity = MathHelper2.Fmtzlong(Omega)
                     Centroid = MathHelper2.Fmtzlong(Kappa)
                     Kurtosis = Centroid - Eccentricity
-                    BinBoundary = Omega * CapabilityData.Sigma(Phase) + CapabilityData.Mean(Phase)
-                    BinUpperBoundary = Kappa * CapabilityData.Sigma(Phase) + CapabilityData.Mean(Phase)
+                    BinBoundary = Omega * _parameters.Sigma(Phase) + _parameters.Mean(Phase)
+                    BinUpperBoundary = Kappa * _parameters.Sigma(Phase) + _parameters.Mean(Phase)
                     Cells(1) = BinBoundary
                     Cells(2) = BinUpperBoundary
                 End If
 
                 ' Kurtosis is the bin's share, so this is its expected count.
-                MinValue = Kurtosis * CapabilityData.capcount(Phase)
+                MinValue = Kurtosis * _parameters.capcount(Phase)
                 Tolerance = Tolerance + MinValue
-                Ratio = Ratio + CapabilityData.Freq(Phase, Bucket)
+                Ratio = Ratio + _parameters.Freq(Phase, Bucket)
                 ' Spacing is the running expected fraction of capcount.
-                Spacing = Tolerance / CapabilityData.capcount(Phase)
+                Spacing = Tolerance / _parameters.capcount(Phase)
 
                 Velocity = Velocity + MinValue
-                Acceleration = Acceleration + CapabilityData.Freq(Phase, Bucket)
+                Acceleration = Acceleration + _parameters.Freq(Phase, Bucket)
 
                 If Spacing > 0.95 And PointCount = 0 Then
-                    Velocity = Velocity + CapabilityData.capcount(Phase) - Tolerance
-                    Acceleration = Acceleration + CapabilityData.capcount(Phase) - Ratio
+                    Velocity = Velocity + _parameters.capcount(Phase) - Tolerance
+                    Acceleration = Acceleration + _parameters.capcount(Phase) - Ratio
                     PointCount = 1
                 End If
 
@@ -171,14 +171,14 @@ Partial Friend NotInheritable Class ControlChartBuilder
 
                 TopMargin = TopMargin + RightMargin
 
-                Cells(3) = FormatHelpers.FormatNumber(CDbl(CapabilityData.Freq(Phase, Bucket)), ResourceStrings.GetString(806837))
-                Cells(4) = FormatHelpers.FormatNumber(Kurtosis * CapabilityData.capcount(Phase), ResourceStrings.GetString(806837))
+                Cells(3) = FormatHelpers.FormatNumber(CDbl(_parameters.Freq(Phase, Bucket)), ResourceStrings.GetString(806837))
+                Cells(4) = FormatHelpers.FormatNumber(Kurtosis * _parameters.capcount(Phase), ResourceStrings.GetString(806837))
                 ' Observed minus expected, first as a count and then as a percentage.
-                Bias = CapabilityData.Freq(Phase, Bucket) - Kurtosis * CapabilityData.capcount(Phase)
+                Bias = _parameters.Freq(Phase, Bucket) - Kurtosis * _parameters.capcount(Phase)
                 Cells(5) = FormatHelpers.FormatNumber(Bias, ResourceStrings.GetString(806837))
-                Cells(6) = FormatHelpers.FormatNumber(100 * CapabilityData.Freq(Phase, Bucket) / CapabilityData.capcount(Phase), ResourceStrings.GetString(806837))
+                Cells(6) = FormatHelpers.FormatNumber(100 * _parameters.Freq(Phase, Bucket) / _parameters.capcount(Phase), ResourceStrings.GetString(806837))
                 Cells(7) = FormatHelpers.FormatNumber(100 * Kurtosis, ResourceStrings.GetString(806837))
-                Bias = 100 * CapabilityData.Freq(Phase, Bucket) / CapabilityData.capcount(Phase) - 100 * Kurtosis
+                Bias = 100 * _parameters.Freq(Phase, Bucket) / _parameters.capcount(Phase) - 100 * Kurtosis
                 Cells(8) = FormatHelpers.FormatNumber(Bias, ResourceStrings.GetString(806837))
                 Cells(9) = FormatHelpers.FormatNumber(RightMargin, ResourceStrings.GetString(804256))
                 ReportPrinter.WriteRecord(Cells(1), SampleSize, Cells(2), SampleSize, Cells(3), SampleSize, Cells(4), SampleSize, Cells(5), SampleSize, Cells(6), SampleSize, Cells(7), SampleSize, Cells(8), SampleSize, Cells(9), SampleSize, Header)
@@ -196,8 +196,8 @@ Partial Friend NotInheritable Class ControlChartBuilder
         ReDim Cells(9)
         ' The totals row prints fixed values, capcount, 100 and 0, not sums of the rows above.
         ' Only the chi-square total is summed.
-        Cells(3) = FormatHelpers.FormatNumber(CapabilityData.capcount(Phase), ResourceStrings.GetString(806837))
-        Cells(4) = FormatHelpers.FormatNumber(CapabilityData.capcount(Phase), ResourceStrings.GetString(806837))
+        Cells(3) = FormatHelpers.FormatNumber(_parameters.capcount(Phase), ResourceStrings.GetString(806837))
+        Cells(4) = FormatHelpers.FormatNumber(_parameters.capcount(Phase), ResourceStrings.GetString(806837))
         Cells(5) = FormatHelpers.FormatNumber(0, ResourceStrings.GetString(806837))
         Cells(6) = FormatHelpers.FormatNumber(100, ResourceStrings.GetString(806837))
         Cells(7) = FormatHelpers.FormatNumber(100, ResourceStrings.GetString(806837))
@@ -210,7 +210,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
         ' is zero. With 5 groups and both flags zero this gives 2.
         GroupCount = TickCount - 1
 
-        If CapabilityData.FixedMeanInt = 0 Then
+        If _parameters.FixedMeanInt = 0 Then
             GroupCount = GroupCount - 1
         End If
 

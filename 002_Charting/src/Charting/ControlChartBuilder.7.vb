@@ -4,7 +4,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
     Private Sub ComputeControlLimits2()
         For Phase = 1 To EndColumn
             If _parameters.RangeChart = 0 Then
-                Coefficient = _parameters.D3Mc
+                Coefficient = _parameters.ThirdMeanConstant
                 Sigma = Mean
                 Correlation = MathHelper2.RangeCenterFactor(_parameters.mincount(Phase), ResidualValues)
                 Variance = MathHelper2.RangeSpreadFactor(_parameters.mincount(Phase), SeriesValues)
@@ -19,7 +19,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                 Depth = Upper
             Else
                 MaxX = MinY
-                Factor = _parameters.F1Mc
+                Factor = _parameters.FirstMeanConstant
                 MaxY = MathHelper2.SigmaCenterFactor(_parameters.mincount(Phase))
                 Precision = MathHelper2.SigmaSpreadFactor(_parameters.mincount(Phase), MaxY)
                 OriginX = MathHelper.ScaleValue(MaxX, MaxY)

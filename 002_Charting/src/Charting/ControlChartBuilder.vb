@@ -366,6 +366,16 @@ Namespace Charting
         RenderCharts()
         UpdateXbarValues()
     End Sub
+    ''' <summary>How the calculation rows were chosen (CalcRows.Method): 0 all (as charted), 1 a row
+    ''' range, 2 all, 3 the last N, 4 a list, 5 segments; the last two use the first and last point's rows.</summary>
+    Private Enum CalcRowsType
+        AllAsChart = 0
+        Row = 1
+        FirstAsChart = 2
+        N = 3
+        AllAsDisplay = 4
+        FirstAsDisplay = 5
+    End Enum
 	End Class
 
 End Namespace
