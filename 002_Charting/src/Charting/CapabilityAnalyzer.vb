@@ -368,5 +368,10 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
         BuildReport3()
         RenderCharts()
     End Sub
+
+    ''' <summary>The exceptions section of the current segment (ControlChartHelpers.WriteRunExceptions).</summary>
+    Private Sub BuildSegmentReport()
+        ControlChartHelpers.WriteRunExceptions(_segmentIndex, _chartParams, _observations, _groupIds, _sortOrder, _headerNames, _captions, _rulers, _rulerCount, _sectionList, _decimalDigits, _heType, _panelForm)
+    End Sub
 End Class
 End Namespace

@@ -347,5 +347,10 @@ Partial Friend NotInheritable Class ChartBuilder
         ComputeControlLimits()
         ComputeXbarStatistics()
     End Sub
+
+    ''' <summary>The exceptions section of the current segment (ControlChartHelpers.WriteRunExceptions).</summary>
+    Private Sub DoTrimLims()
+        ControlChartHelpers.WriteRunExceptions(Index, _chartParams, RuleFlags, _sortOrder, _columnIndices, _columnLabels, _captionTexts, _rulers, _rulerCount, _sections, _cellAlignment, _currentCell, _panelForm)
+    End Sub
 End Class
 End Namespace

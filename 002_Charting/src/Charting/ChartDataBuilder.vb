@@ -388,5 +388,10 @@ Namespace Charting
         UpdateXbarValues()
         SetPresentationTitles()
     End Sub
+
+    ''' <summary>The exceptions section of the current segment (ControlChartHelpers.WriteRunExceptions).</summary>
+    Private Sub BuildRowReport()
+        ControlChartHelpers.WriteRunExceptions(Index, _parameters, XbarTypes, _violationFlags, _groupSizes, _pointLabels, _messages, _rulers, _rulerCount, _sectionLists, _decimalPlaces, _entryType, _panel)
+    End Sub
     End Class
 End Namespace

@@ -381,5 +381,10 @@ Partial Friend NotInheritable Class ChartParameters
         ComputeSpecBounds()
         FillSubgroupStatistics()
     End Sub
+
+    ''' <summary>The exceptions section of the current segment (ControlChartHelpers.WriteRunExceptions).</summary>
+    Private Sub PrintRSidePlot()
+        ControlChartHelpers.WriteRunExceptions(MinimumRows, _chartParams, XbarCharts, ColumnOrder, RowOrder, GroupNames, _messages, _rulers, SectionIndex, SectionLists, Iterations, ReferenceType, _panel)
+    End Sub
 End Class
 End Namespace

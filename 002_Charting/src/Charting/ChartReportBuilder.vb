@@ -366,5 +366,10 @@ Namespace Charting
         BuildXbarChartData()
         FillXbarValues()
     End Sub
+
+    ''' <summary>The exceptions section of the current segment (ControlChartHelpers.WriteRunExceptions).</summary>
+    Private Sub WriteSecondChartSection()
+        ControlChartHelpers.WriteRunExceptions(GroupIndex, Parameters, Bars, _rowIndexes, _columnIndexes, PointNotes, Messages, _rulers, _bandCount, _sectionLists, _groupCount, Report, Panel)
+    End Sub
     End Class
 End Namespace

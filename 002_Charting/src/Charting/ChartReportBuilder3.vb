@@ -690,5 +690,10 @@ Partial Friend NotInheritable Class ChartReportBuilder3
         BuildChartData()
         FillChartColumns()
     End Sub
+
+    ''' <summary>The exceptions section of the current segment (ControlChartHelpers.WriteRunExceptions).</summary>
+    Private Sub XbarRPagePlotRoutine()
+        ControlChartHelpers.WriteRunExceptions(_currentIndex, _chartParams, _xbarRecords, SampleSizes, SubgroupIds, SeriesNames, AxisLabels, _rulers, ShapeIndex, Sections, RowIndex, HeKind, _panel)
+    End Sub
 End Class
 End Namespace

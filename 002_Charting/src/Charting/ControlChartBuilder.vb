@@ -376,6 +376,11 @@ Namespace Charting
         AllAsDisplay = 4
         FirstAsDisplay = 5
     End Enum
+
+    ''' <summary>The exceptions section of the current segment (ControlChartHelpers.WriteRunExceptions).</summary>
+    Private Sub BuildToleranceReport()
+        ControlChartHelpers.WriteRunExceptions(Phase, _parameters, _points, RowIndices, ColumnIndices, AxisLabels, _messages, _rulers, SectionCount, SectionList, SampleSize, Header, _panel)
+    End Sub
 	End Class
 
 End Namespace

@@ -327,5 +327,10 @@ Partial Friend NotInheritable Class ControlChartCalculator
         ComputeXbarLimits()
         ComputeSubgroupStatistics()
     End Sub
+
+    ''' <summary>The exceptions section of the current segment (ControlChartHelpers.WriteRunExceptions).</summary>
+    Private Sub PlotBoxChart()
+        ControlChartHelpers.WriteRunExceptions(RowIndex, _chartParams, _subgroups, GroupIds, RankOrder, Names, _labels, _rulers, Generation, _sectionLists, Iterations, EstimatorKind, _panelForm)
+    End Sub
 End Class
 End Namespace

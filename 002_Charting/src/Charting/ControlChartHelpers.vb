@@ -114,6 +114,82 @@ Namespace Charting
         End Function
 
         ''' <summary>
+        ''' The exceptions section of a control-chart report for segment seg: each subgroup flagged
+        ''' by a run rule (Xruns) with its row, mean, range or SD and label, the table heading again
+        ''' after every MaxCount lines; with no exceptions one page saying so. FirstRows/LastRows
+        ''' are the segments' row spans, PointLabels the subgroup labels, Decimals the digits of the
+        ''' values. (The procedures' own copies of this step are not in the files; ChartData's
+        ''' WriteExceptionReport is the one that is.)
+        ''' </summary>
+        Public Sub WriteRunExceptions(ByVal seg As Integer, ByRef p As QCXbarParmsType, ByRef Xbars() As Xbartype, ByRef FirstRows() As Integer, ByRef LastRows() As Integer, ByRef PointLabels() As String, ByRef Messages() As String, ByRef Rulers() As PlotData.RulerType, ByRef SectionCount As Integer, ByRef SectionList() As PlotData.SectionListType, ByVal Decimals As Integer, ByRef He As PlotData.HeType, ByVal Panel As PanelFrm)
+            Dim lines As Integer = 0
+            Dim cells() As Object
+            ReportPrinter.AddSection(128, 28, SectionCount, SectionList)
+            RichTextHelper.AppendNote(Panel.RichTextBox_Notes, Messages(28))
+            ReportSettings.LayoutSettings.ReportStyle = 3 + p.NumExceptions
+            If p.NumExceptions = 0 Then
+                He.TitleRuler = Rulers(6)
+                ReportPrinter.PrintReport(He)
+                AppHelpers.Tick()
+                ReportPrinter.ApplyTabsToSelection(Rulers(1), He)
+                ReportPrinter.SetPosition(He, 1, 1)
+                He.FirstSectionTitle = 1
+                ReportPrinter.WriteLabel(StringTable2.GetText(823436), StringTable2.GetText(823436), 0, He)
+                ReportPrinter.ApplyTabsToSelection(Rulers(4), He)
+                ReportPrinter.Commit(He)
+                ReportPrinter.SetPosition(He, 0, 0)
+                ReportPrinter.WriteCell(StringTable2.GetText(875690), 0, He)
+                ReportPrinter.Commit(He)
+                Exit Sub
+            End If
+            For n As Integer = 1 To p.obscount
+                If seg = Math.Abs(Xbars(n).Segment) Then
+                    If Xbars(n).Xruns <> 0 Or Xbars(n).Rruns <> 0 Then
+                        If lines = 0 Then
+                            He.TitleRuler = Rulers(6)
+                            ReportPrinter.PrintReport(He)
+                            AppHelpers.Tick()
+                            ReportPrinter.ApplyTabsToSelection(Rulers(1), He)
+                            ReportPrinter.SetPosition(He, 1, 1)
+                            Dim rowsText As String = StringTable2.GetText(874177) & FirstRows(seg) & StringTable2.GetText(819697) & LastRows(seg)
+                            He.FirstSectionTitle = 1
+                            ReportPrinter.WriteLabel(Messages(28) & rowsText, Messages(28) & rowsText, 0, He)
+                            ReportPrinter.ApplyTabsToSelection(Rulers(4), He)
+                            Dim spreadLabel As String
+                            If p.RangeChart = 0 Then
+                                spreadLabel = StringTable2.GetText(179036)
+                            Else
+                                spreadLabel = StringTable2.GetText(413402)
+                            End If
+                            ReportPrinter.WriteCell("", 0, "", 0, "", 0, StringTable2.GetText(83544), 0, "", 0, He)
+                            ReportPrinter.WriteCell(StringTable2.GetText(83544), 0, StringTable2.GetText(339307), 0, spreadLabel, 0, StringTable2.GetText(260853), 0, StringTable2.GetText(789419), 0, He)
+                            ReportPrinter.SetPosition(He, 0, 0)
+                        End If
+                        lines = lines + 1
+                        ReDim cells(6)
+                        cells(1) = Xbars(n).Row
+                        cells(2) = Xbars(n).xbar
+                        If p.RangeChart = 0 Then
+                            cells(3) = Xbars(n).Range
+                        Else
+                            cells(3) = Xbars(n).StandardDeviation
+                        End If
+                        cells(4) = PointLabels(n)
+                        If Xbars(n).Xruns <> 0 Then
+                            cells(5) = StringTable2.GetText(875811) & Messages(10 + Math.Abs(Xbars(n).Xruns))
+                            ReportPrinter.WriteCell(cells(1), 0, cells(2), Decimals, cells(3), Decimals, cells(4), 0, cells(5), 0, He)
+                        End If
+                    End If
+                    If lines = ReportSettings.LayoutSettings.MaxCount Or n = p.obscount Then
+                        lines = 0
+                        ReportPrinter.EndTable(He)
+                    End If
+                End If
+            Next
+            ReportPrinter.Commit(He)
+        End Sub
+
+        ''' <summary>
         ''' Least-squares trend of the chosen statistic against Row for one segment: xbar (ChartType
         ''' 1), SSTotal (99), otherwise Range or StandardDeviation depending on RangeChart. For
         ''' example, rows 1,2,3 with values 2,4,6 give mean row 2, mean value 4, sxx 2, sxy 4, so
