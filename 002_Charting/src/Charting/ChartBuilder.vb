@@ -343,8 +343,8 @@ Partial Friend NotInheritable Class ChartBuilder
         _axisSettings = Records
         _panelForm = Frm
         SetReportHeader()
-        BuildReport()
         ComputeControlLimits()
+        BuildReport()
         ComputeXbarStatistics()
     End Sub
 

@@ -368,8 +368,8 @@ Partial Friend NotInheritable Class ChartData
         _axisSets = Records
         _panel = Frm
         SetReportTitles()
-        BuildReport()
         BuildChart()
+        BuildReport()
         UpdateSubgroupValues()
     End Sub
 End Class

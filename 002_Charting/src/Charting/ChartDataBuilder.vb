@@ -383,10 +383,10 @@ Namespace Charting
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         _chartSegments = Records
         _panel = Frm
-        BuildReport2()
-        BuildChartData()
-        UpdateXbarValues()
         SetPresentationTitles()
+        BuildChartData()
+        BuildReport2()
+        UpdateXbarValues()
     End Sub
 
     ''' <summary>The exceptions section of the current segment (ControlChartHelpers.WriteRunExceptions).</summary>

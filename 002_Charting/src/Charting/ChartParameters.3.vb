@@ -771,6 +771,9 @@ Partial Friend NotInheritable Class ChartParameters
 		_chartParams.REWMAmin = 1.7E+308
 		_chartParams.REWMAmax = -1.7E+308
 		RulerCount = 1
+		_chartParams.ChartType = 1
+		ComputeSpecBounds()
+		CountRunExceptions()
 		_chartParams.ChartType = 0
 		ComputeXbarLimits()
 		CountRunExceptions()

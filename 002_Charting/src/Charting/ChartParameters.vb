@@ -376,9 +376,8 @@ Partial Friend NotInheritable Class ChartParameters
         SampleRecords = Records
         _panel = Frm
         SetReportTitles()
-        BuildReport()
         BuildChartData()
-        ComputeSpecBounds()
+        BuildReport()
         FillSubgroupStatistics()
     End Sub
 

@@ -362,8 +362,8 @@ Namespace Charting
         SubgroupRecords = Records
         Panel = Frm
         SetReportTitles()
-        BuildReport()
         BuildXbarChartData()
+        BuildReport()
         FillXbarValues()
     End Sub
 

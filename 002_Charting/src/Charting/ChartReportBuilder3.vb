@@ -686,8 +686,8 @@ Partial Friend NotInheritable Class ChartReportBuilder3
         GridCells = Records
         _panel = Frm
         SetPttTitleLines()
-        BuildReport()
         BuildChartData()
+        BuildReport()
         FillChartColumns()
     End Sub
 

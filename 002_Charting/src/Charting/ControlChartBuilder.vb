@@ -360,11 +360,11 @@ Namespace Charting
         ItemRecords = Records
         _panel = Frm
         SetReportHeader()
-        RenderReport()
         BuildChartData()
-        RunAnalysis()
-        RenderCharts()
         UpdateXbarValues()
+        RunAnalysis()
+        RenderReport()
+        RenderCharts()
     End Sub
     ''' <summary>How the calculation rows were chosen (CalcRows.Method): 0 all (as charted), 1 a row
     ''' range, 2 all, 3 the last N, 4 a list, 5 segments; the last two use the first and last point's rows.</summary>

@@ -353,8 +353,8 @@ Partial Friend NotInheritable Class ControlChartBuilder2
         _dataItems = Records
         _panelForm = Frm
         SetTitleLines()
-        BuildReport()
         BuildChart()
+        BuildReport()
         FillXbarValues()
     End Sub
 End Class

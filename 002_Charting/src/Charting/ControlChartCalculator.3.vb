@@ -702,6 +702,9 @@ Partial Friend NotInheritable Class ControlChartCalculator
         _chartParams.REWMAmin = 1.7E+308
         _chartParams.REWMAmax = -1.7E+308
         Tally = 1
+        _chartParams.ChartType = 1
+        ComputeXbarLimits()
+        CountRunExceptions()
         _chartParams.ChartType = 0
         ComputeControlLimits2()
         CountRunExceptions()

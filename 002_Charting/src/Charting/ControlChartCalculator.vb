@@ -322,9 +322,8 @@ Partial Friend NotInheritable Class ControlChartCalculator
         ControlCharts = Records
         _panelForm = Frm
         SetTitleBlock()
-        BuildReportPages()
         Build2()
-        ComputeXbarLimits()
+        BuildReportPages()
         ComputeSubgroupStatistics()
     End Sub
 
