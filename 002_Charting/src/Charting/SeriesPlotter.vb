@@ -311,7 +311,7 @@ Namespace Charting
                 ' Plots one point per lag, giving 2*maxLag+1 points with the lag on the X axis.
                 For innerLoop = -maxLag To maxLag
                     pointCount = pointCount + 1
-                    KMPlotHelpers.AddPoint(innerLoop, correlations(innerLoop + maxLag), lines(1).Groups(1))
+                    KMPlotHelpers.AddDataPoint(innerLoop, correlations(innerLoop + maxLag), lines(1).Groups(1))
                 Next
                 With labels
                     .M = xVariableName & StringTable2.GetText(292912) & yVariableName
@@ -342,7 +342,7 @@ Namespace Charting
                         plotValue = yValues(innerLoop)
                     End If
                     If plotValue <> -1.7e+308 Then
-                        KMPlotHelpers.AddPoint(innerLoop, plotValue, lines(1).Groups(1))
+                        KMPlotHelpers.AddDataPoint(innerLoop, plotValue, lines(1).Groups(1))
                     End If
                 Next
                 If seriesIndex = 1 Then
