@@ -586,7 +586,7 @@ Partial Friend Module AxisLayoutModule
     ''' share arrays with the source.
     ''' </summary>
     <Serializable()>
-    Partial Friend Structure QCPlotLineDataType
+    Friend Structure QCPlotLineDataType
         Implements ICloneable
 
         Public NumGroups As Integer

@@ -20,7 +20,7 @@ Namespace Charting
                 Dim plotLines(9) As AxisLayoutModule.QCPlotLineDataType
                 Dim lineIndex As Integer
                 For lineIndex = 0 To 9
-                    plotLines(lineIndex).Initialize(1)
+                    plotLines(lineIndex).Reset(1)
                 Next
 
                 Dim CharNum As Integer = 64
@@ -147,7 +147,7 @@ Namespace Charting
                 Dim plotLines(9) As AxisLayoutModule.QCPlotLineDataType
                 Dim lineIndex As Integer
                 For lineIndex = 0 To 9
-                    plotLines(lineIndex).Initialize(1)
+                    plotLines(lineIndex).Reset(1)
                 Next
 
                 Dim CharNum As Integer = 68
@@ -224,7 +224,7 @@ Namespace Charting
                 Dim plotLines(9) As AxisLayoutModule.QCPlotLineDataType
                 Dim lineIndex As Integer
                 For lineIndex = 0 To 9
-                    plotLines(lineIndex).Initialize(1)
+                    plotLines(lineIndex).Reset(1)
                 Next
 
                 Dim CharNum As Integer = 72

@@ -22,7 +22,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
             Dim QCDat(9) As AxisLayoutModule.QCPlotLineDataType
             ' All ten line slots are initialised even when a chart kind leaves some of them empty.
             For i = 0 To 9
-                QCDat(i).Initialize(1)
+                QCDat(i).Reset(1)
             Next
 
             ' Each chart kind passes its own pair of line numbers to EditQCPlot.
@@ -99,7 +99,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 
             Dim QCDat(9) As AxisLayoutModule.QCPlotLineDataType
             For i = 0 To 9
-                QCDat(i).Initialize(1)
+                QCDat(i).Reset(1)
             Next
 
             XbarLineCol = 80 : RangeLineCol = 81
@@ -231,7 +231,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 
             Dim QCDat(9) As AxisLayoutModule.QCPlotLineDataType
             For i = 0 To 9
-                QCDat(i).Initialize(1)
+                QCDat(i).Reset(1)
             Next
 
             XbarLineCol = 84 : RangeLineCol = 85

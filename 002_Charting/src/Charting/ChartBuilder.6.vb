@@ -12,7 +12,7 @@ Partial NotInheritable Friend Class ChartBuilder
             ' at LineLabelKind.First, so those must stay inside this range.
             ReDim TwoPVs(9)
             For i = 0 To 9
-                TwoPVs(i).Initialize(1)
+                TwoPVs(i).Reset(1)
             Next i
             Dim r As Double
             Dim ZBarLegendSerieNum As Integer
@@ -132,7 +132,7 @@ Partial NotInheritable Friend Class ChartBuilder
             Dim TwoPVs() As AxisLayoutModule.QCPlotLineDataType
             ReDim TwoPVs(9)
             For i = 0 To 9
-                TwoPVs(i).Initialize(1)
+                TwoPVs(i).Reset(1)
             Next i
             Dim r As Double
             Dim ZBarLegendSerieNum As Integer

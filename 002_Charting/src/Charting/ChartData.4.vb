@@ -341,7 +341,7 @@ Namespace Charting
                 ' target and specification lines.
                 ReDim qcchartdata(9)
                 For j = 0 To 9
-                    qcchartdata(j).Initialize(1)
+                    qcchartdata(j).Reset(1)
                 Next
 
                 usecolor = 68

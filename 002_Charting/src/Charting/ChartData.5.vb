@@ -13,7 +13,7 @@ Partial Friend NotInheritable Class ChartData
 
             Dim Plotlines(9) As AxisLayoutModule.QCPlotLineDataType
             For j = 0 To 9
-                Plotlines(j).Initialize(1)
+                Plotlines(j).Reset(1)
             Next
             nwv = 84
             sdi = 85

@@ -23,7 +23,7 @@ Partial Friend NotInheritable Class ChartDataBuilder
 
 				'Initialize xbarline.
 				For i_arg = 0 To 9
-					arg(i_arg).Initialize(1)
+					arg(i_arg).Reset(1)
 				Next i_arg
 
 				Dim RCI As Integer = 64
@@ -192,7 +192,7 @@ Partial Friend NotInheritable Class ChartDataBuilder
 				Dim i_arg As Integer
 				'Initialize xbarline.
 				For i_arg = 0 To 9
-					arg(i_arg).Initialize(1)
+					arg(i_arg).Reset(1)
 				Next i_arg
 
 				Dim RCI As Integer = 80

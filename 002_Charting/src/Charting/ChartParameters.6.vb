@@ -26,7 +26,7 @@ Namespace Charting
         ' zone lines starting at LineLabelKind.First, and specs (9).
         ReDim AllLines(9)
         For LineCount = 0 To 9
-          AllLines(LineCount).Initialize(1)
+          AllLines(LineCount).Reset(1)
         Next
 
         ' FontStyle is a class field used as the subgroup counter. After the loop it is left at
@@ -156,7 +156,7 @@ Namespace Charting
       Try
         ReDim AllLines(9)
         For LineCount = 0 To 9
-          AllLines(LineCount).Initialize(1)
+          AllLines(LineCount).Reset(1)
         Next
         ' i2 is the first subgroup plotted, and i1 is handed on to EditQCPlot. When MaxCount is 1
         ' or less, plotting starts at subgroup 2, except for method 1 not starting at row 1 or

@@ -27,7 +27,7 @@ Namespace Charting
                 ' The sigma zones take the slots starting at LineLabelKind.First.
                 ReDim ochartgrpx(0 To 9)
                 For tn = 0 To 9
-                    ochartgrpx(tn).Initialize(1)
+                    ochartgrpx(tn).Reset(1)
                 Next tn
 
                 lrID1 = 64
@@ -177,7 +177,7 @@ Namespace Charting
             Try
                 ReDim ochartgrpr(0 To 9)
                 For tn = 0 To 9
-                    ochartgrpr(tn).Initialize(1)
+                    ochartgrpr(tn).Reset(1)
                 Next tn
 
                 lrID1 = 80

@@ -34,7 +34,7 @@ Namespace Charting
                 ReDim myplot(9) ' plot type array
 
                 For I = 0 To 9
-                    myplot(I).Initialize(1)
+                    myplot(I).Reset(1)
                 Next
 
                 PlotFlag = 64
@@ -182,7 +182,7 @@ Namespace Charting
 
 
                 For I = 0 To 9
-                    myplot(I).Initialize(1)
+                    myplot(I).Reset(1)
                 Next
 
                 PlotFlag = 80

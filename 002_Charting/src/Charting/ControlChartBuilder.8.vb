@@ -30,7 +30,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
             For i As Int32 = 0 To 9
                 ' All ten slots are initialized, even ones this chart leaves empty, because
                 ' EditQCPlot receives the whole array.
-                data(i).Initialize(1)
+                data(i).Reset(1)
             Next i
 
             ' Each chart kind passes its own pair of line numbers (64/65 here, 68/69 and 72/73 in
@@ -174,7 +174,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
 
             '{ beginning of point value storage }
             For i As Int32 = 0 To 9
-                data(i).Initialize(1)
+                data(i).Reset(1)
             Next i
 
             DataBoxLineNum1 = 68 '{ this is the number of the first line of stored points }
@@ -255,7 +255,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
             '{ beginning of point value storage }
 
             For i As Int32 = 0 To 9
-                data(i).Initialize(1)
+                data(i).Reset(1)
             Next i
             DataBoxLineNum1 = 72 '{ this is the number of the first line of stored points }
             DataBoxLineNum2 = 73 '{ this is the number of the second line of stored points }

@@ -23,7 +23,7 @@ Namespace Charting
                 Dim PLines(9) As AxisLayoutModule.QCPlotLineDataType
 
                 For I As Integer = 0 To 9
-                    PLines(I).Initialize(1)
+                    PLines(I).Reset(1)
                 Next I
 
                 ' Each chart passes its own pair of these values to EditQCPlot.
@@ -85,7 +85,7 @@ Namespace Charting
                 Dim PLines(9) As AxisLayoutModule.QCPlotLineDataType
 
                 For I As Integer = 0 To 9
-                    PLines(I).Initialize(1)
+                    PLines(I).Reset(1)
                 Next I
 
                 obsunder = 80
@@ -212,7 +212,7 @@ Namespace Charting
                 Dim PLines(9) As AxisLayoutModule.QCPlotLineDataType
 
                 For I As Integer = 0 To 9
-                    PLines(I).Initialize(1)
+                    PLines(I).Reset(1)
                 Next I
 
                 obsunder = 84

@@ -369,7 +369,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 		Try
 			Dim Plotvar(9) As AxisLayoutModule.QCPlotLineDataType
 			For I = 0 To 9
-				Call Plotvar(I).Initialize(1)
+				Call Plotvar(I).Reset(1)
 			Next 
 			
 			SeqCol = 72

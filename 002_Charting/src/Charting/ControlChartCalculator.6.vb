@@ -34,7 +34,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
             ' and spec.
             p = New AxisLayoutModule.QCPlotLineDataType(9) {}
             For k = 0 To 9
-                p(k).Initialize(1)
+                p(k).Reset(1)
             Next
             ch = 64
             j = 65
@@ -202,7 +202,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
             If (_chartParams.obscount < 1) Then Exit Sub
             s = New AxisLayoutModule.QCPlotLineDataType(9) {}
             For k = 0 To 9
-                s(k).Initialize(1)
+                s(k).Reset(1)
             Next
             e = 80
             j = 81

@@ -24,7 +24,7 @@ Partial Module ChartStructures
 			' and Meta. Moving them later could overwrite those settings.
 			Legend.Reset()
 			Labs.Reset()
-			PlotData.Reset()
+			PlotData.Initialize()
 			Meta.Reset()
 			
 			DataType = 0

@@ -2,11 +2,7 @@ Namespace Charting
 Partial Module ChartStructures
     Partial Public Structure PlotDataType
 
-        ''' <summary>The defaults (Initialize) under the names its callers use: Reset, AllocateArrays.</summary>
-        Friend Sub Reset()
-            Initialize()
-        End Sub
-
+        ''' <summary>The defaults (Initialize) under the name its callers use: AllocateArrays.</summary>
         Friend Sub AllocateArrays()
             Initialize()
         End Sub
