@@ -12,13 +12,13 @@ Partial Friend NotInheritable Class ChartParameters
                 AppHelpers.Tick()
                 RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & ColorIndex)
             End If
-            ExportHelpers.StoreCell(XbarCharts(ColorIndex).xbar, 1, 1, XbarCharts(ColorIndex).Row, ClassBoundaries, ContingencyTable)
+            ExportHelpers.StoreResultValue(XbarCharts(ColorIndex).xbar, 1, 1, XbarCharts(ColorIndex).Row, ClassBoundaries, ContingencyTable)
             ' Column 2 holds the range when RangeChart is 0 and the standard deviation otherwise.
             If _chartParams.RangeChart = 0 Then
-                ExportHelpers.StoreCell(XbarCharts(ColorIndex).Range, 2, 1, XbarCharts(ColorIndex).Row, ClassBoundaries, ContingencyTable)
+                ExportHelpers.StoreResultValue(XbarCharts(ColorIndex).Range, 2, 1, XbarCharts(ColorIndex).Row, ClassBoundaries, ContingencyTable)
 
             Else
-                ExportHelpers.StoreCell(XbarCharts(ColorIndex).StandardDeviation, 2, 1, XbarCharts(ColorIndex).Row, ClassBoundaries, ContingencyTable)
+                ExportHelpers.StoreResultValue(XbarCharts(ColorIndex).StandardDeviation, 2, 1, XbarCharts(ColorIndex).Row, ClassBoundaries, ContingencyTable)
 
             End If
         Next
@@ -181,7 +181,7 @@ Partial Friend NotInheritable Class ChartParameters
                 ' obscount.
                 If MinimumRows = Math.Abs(XbarCharts(FontStyle).Segment) Then
                     'Call routine to check zones, output text within the routine
-                    CheckZoneRules(MinimumRows, FontStyle, ReferenceCount, _chartParams, ResidualMatrix, _sigmaTable, CovarianceMatrix, _altMeanTable, XbarCharts, Ordering, _panel)
+                    ControlChartHelpers.EvaluateRunRules(MinimumRows, FontStyle, ReferenceCount, _chartParams, ResidualMatrix, _sigmaTable, CovarianceMatrix, _altMeanTable, XbarCharts, Ordering, _panel)
                     ' Ordering is scanned from rule 1 upward, and the first rule that fired is the
                     ' one recorded. When runs are off, only rule 1 is examined.
                     For SortKey = 1 To SectionCount

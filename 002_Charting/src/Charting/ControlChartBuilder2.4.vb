@@ -34,7 +34,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 			For _decimalIndex = _barParams.First To _barParams.Last
 				
 				If ConditionChecker.TryAdvance(_decimalIndex) Then
-					_isDirty = VarRowOK(_decimalIndex)
+					_isDirty = ControlChartHelpers.RowInUse(_decimalIndex, _barParams)
 					If _isDirty Then
 						If _isFirstRow Then
 							
@@ -89,7 +89,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 			For _decimalIndex = _barParams.First To _barParams.Last
 				
 				If ConditionChecker.TryAdvance(_decimalIndex) Then
-					_isDirty = VarRowOK(_decimalIndex)
+					_isDirty = ControlChartHelpers.RowInUse(_decimalIndex, _barParams)
 					If _isDirty Then
 						GroupSize = GroupSize + 1
 						If GroupSize > _barParams.SubgroupSize Then
@@ -153,7 +153,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 			For _decimalIndex = _barParams.First To _barParams.Last
 				
 				If ConditionChecker.TryAdvance(_decimalIndex) Then
-					_isDirty = VarRowOK(_decimalIndex)
+					_isDirty = ControlChartHelpers.RowInUse(_decimalIndex, _barParams)
 					If _isDirty Then
 						If _isFirstRow Then
 							T_Packet.Row = _decimalIndex
@@ -233,7 +233,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 			For _decimalIndex = _barParams.First To _barParams.Last
 				
 				If ConditionChecker.TryAdvance(_decimalIndex) Then
-					_isDirty = VarRowOK(_decimalIndex)
+					_isDirty = ControlChartHelpers.RowInUse(_decimalIndex, _barParams)
 					If _isDirty Then
 						CGrpPtr = CGrpPtr + 1
 						' The first subgroup takes its labels from its first row. Each later
@@ -369,7 +369,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 		Try
 			Dim Plotvar(9) As AxisLayoutModule.QCPlotLineDataType
 			For I = 0 To 9
-				Call Plotvar(I).Initialize(1)
+				Call Plotvar(I).Reset(1)
 			Next 
 			
 			SeqCol = 72
@@ -386,13 +386,13 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 				' With PrimaryFlag zero, the flag argument is always True. Otherwise it is True
 				' only when MA lies outside MaLimits.
 				If _barParams.PrimaryFlag = 0 Then
-					Call AxisLayoutModule.AddLimitLine(_currentRow, _points(_currentRow).MA, _
+					Call AxisLayoutModule.AddLimitLine(_currentRow, _points(_currentRow).MovingAverage, _
 					-1.7E+308, -1.7E+308, True, Plotvar(1).Groups(1), _points(_currentRow).Xruns, _
 					_names(_currentRow), _categories(_currentRow))
 				Else
-					Call AxisLayoutModule.AddLimitLine(_currentRow, _points(_currentRow).MA, _
+					Call AxisLayoutModule.AddLimitLine(_currentRow, _points(_currentRow).MovingAverage, _
 					-1.7E+308, -1.7E+308, _
-					(_points(_currentRow).MA > _points(_currentRow).MaLimits.Upper) Or (_points(_currentRow).MA < _points(_currentRow).MaLimits.Lower), _
+					(_points(_currentRow).MovingAverage > _points(_currentRow).MaLimits.Upper) Or (_points(_currentRow).MovingAverage < _points(_currentRow).MaLimits.Lower), _
 					Plotvar(1).Groups(1), _points(_currentRow).Xruns, _
 					_names(_currentRow), _categories(_currentRow))
 					
