@@ -312,16 +312,18 @@ Namespace Charting
 
         ''' <summary>
         ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
-        ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
-        ''' their order (reading and set-up first).
+        ''' the panel, from which the steps read their inputs, and runs the steps in the order their data
+        ''' need: the data are read and summed, the selection is checked (a failed check ends the run),
+        ''' then the fit, its residuals and the report.
         ''' </summary>
         Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
             _items = Records
             _panel = Frm
-            ValidateVariables()
-            ComputeStatistics()
-            ComputeCorrelationMatrix()
             ComputeStatistics2()
+            ValidateVariables()
+            If _position = -1 Then Exit Sub
+            ComputeCorrelationMatrix()
+            ComputeStatistics()
             ComputeResiduals()
             WriteReport()
             WriteTitleSection()

@@ -282,18 +282,20 @@ Partial Friend NotInheritable Class ReportBuilder2
 
     ''' <summary>
     ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
-    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
-    ''' their order (reading and set-up first).
+    ''' the panel, from which the steps read their inputs, and runs the steps in the order their data
+    ''' need: the data are read and summed, the selection is checked (a failed check ends the run),
+    ''' then the fit, its residuals and the report.
     ''' </summary>
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         ResultRows = Records
         _panelForm = Frm
+        ComputeStatistics()
         ValidateInputs()
+        If _resultCode = -1 Then Exit Sub
+        ComputeEigenSystem()
         Fit()
         BuildFirstScatterPlot()
         BuildSecondScatterPlot()
-        ComputeEigenSystem()
-        ComputeStatistics()
         FillNoteStatistics()
         WriteDataTable()
         WriteSummarySection()
