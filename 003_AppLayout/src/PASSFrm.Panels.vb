@@ -1,15 +1,23 @@
 Partial Public Class PASSFrm
     ''' <summary>
-    ''' Shows the procedure panel of procId, building it on the first visit or after it was closed
+    ''' Shows the procedure panel of procId, building it from its layout (its items laid out as the
+    ''' panel's fields and filled with their values) on the first visit or after it was closed
     ''' (Mode 1 marks a slot that has a panel, for CloseAllWindows) and reusing it otherwise.
     ''' </summary>
     Private Sub ShowPanel(ByVal procId As Integer)
         If SharedState.PanelForms Is Nothing Then ReDim SharedState.PanelForms(UBound(SharedState.RecordTable))
         If SharedState.PanelForms(procId) Is Nothing OrElse SharedState.PanelForms(procId).IsDisposed Then
+            Dim n As Integer, items() As SharedTypes.PanelObjType = Nothing, title As String = ""
+            Dim state As New LabelLayout.PanelState()
+            LabelLayout.BuildPanelObjects(procId, n, items, title, state)
             SharedState.PanelForms(procId) = New BRAVATRO.PanelFrm
             SharedState.PanelForms(procId).ProcIdNum = procId
+            SharedState.PanelForms(procId).Text = title
+            SharedState.PanelForms(procId).InitFromFields(items, n)
             SharedState.PanelForms(procId).Panel_Init()
             SharedState.RecordTable(procId).Mode = 1
+            LabelLayout.CopyPanelValues(items, n, SharedState.PanelForms(procId), procId)
+            LabelLayout.UpdatePanelControls(items, n, SharedState.PanelForms(procId))
         End If
         SharedState.PanelForms(procId).Show()
         SharedState.PanelForms(procId).Activate()

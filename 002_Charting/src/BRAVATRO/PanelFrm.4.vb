@@ -44,10 +44,12 @@ Partial Public NotInheritable Class PanelFrm
                 Panel_Analysis_NumBox.Text = "Proc ID num: " & ProcIdNum
                 HelpPopup_Textbox1.Text = "Proc ID name: " & ReportSettings.Entries(ProcIdNum).ProcName
             End If
+        Else
+            LineParser.GetColumnCount(ITabCaption, " "c, NewTabCaption)
         End If
 
-        ' Arrays are 1-based and slot 0 stays unused. When Mode is not 0, NumTabs and NumFields
-        ' keep their earlier values.
+        ' Arrays are 1-based and slot 0 stays unused. When Mode is not 0, NumTabs, NumFields and
+        ' the tab captions (ITabCaption) are the ones the caller set.
         ReDim LayoutPanel1(NumTabs)
         ReDim TabButtonPanel1(NumTabs)
         ReDim TabButton1(NumTabs)

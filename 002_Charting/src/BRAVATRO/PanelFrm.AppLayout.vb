@@ -62,6 +62,48 @@ Partial Public Class PanelFrm
         Return _recentSeparator
     End Function
 
+    ''' <summary>
+    ''' Takes the panel's fields from AppLayout's item records (items 1 to count, Field): each item
+    ''' in use becomes a record of its control kind on its page (Page 0 is tab 1) at its Top and
+    ''' LeftEdge, and Panel_Init, in Mode 1 (the records come from the caller), lays them out.
+    ''' AppLayout's kinds 43 to 45, 80 and 83 are value boxes, 70 the solve-for list, 71 to 73 a
+    ''' sub-heading, title label and spacer, 81 and 82 variable combo boxes.
+    ''' </summary>
+    Public Sub InitFromFields(ByVal items As Array, ByVal count As Integer)
+        ReportSettings.Mode = 1
+        ' App's procedure table has no entries of AppLayout's procedures: an empty one stands for them.
+        If ReportSettings.Entries Is Nothing OrElse UBound(ReportSettings.Entries) < ProcIdNum Then ReDim Preserve ReportSettings.Entries(ProcIdNum)
+        If ReportSettings.Entries(ProcIdNum) Is Nothing Then ReportSettings.Entries(ProcIdNum) = New ReportSettings.ProcEntry
+        NumFields = count
+        ReDim Field(count)
+        ReDim Records(count)
+        NumTabs = 0
+        For k As Integer = 1 To count
+            Field(k) = items.GetValue(k)
+            With Records(k)
+                .Command1 = Field(k).Type
+                Select Case .Command1
+                    Case 43, 44, 45, 80, 83 : .Command1 = Enums._ButtonType.TextBox_3
+                    Case 70 : .Command1 = Enums._ButtonType.SolveForList_100
+                    Case 71 : .Command1 = Enums._ButtonType.SubHeadingPanel_26
+                    Case 72 : .Command1 = Enums._ButtonType.LabelTitle_27
+                    Case 73 : .Command1 = Enums._ButtonType.VertSpacer_28
+                    Case 81, 82 : .Command1 = Enums._ButtonType.ComboVarSel_43
+                End Select
+                If Field(k).Page < 0 Then .Command1 = -1
+                .Ylocation = Field(k).Page
+                .RefX = Field(k).LeftEdge
+                .RefY = Field(k).Top
+                .Notes = Field(k).LblCaption
+                NumTabs = Math.Max(NumTabs, .Ylocation + 1)
+            End With
+        Next
+        ITabCaption = ""
+        For t As Integer = 1 To NumTabs
+            ITabCaption = Trim(ITabCaption & " " & CStr(t))
+        Next
+    End Sub
+
     ''' <summary>A document view that loads the rich-text file DocumentPath names.</summary>
     Public Class ResultsViewer
         Inherits TXTextControl.TextControl

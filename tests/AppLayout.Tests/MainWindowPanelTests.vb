@@ -1,0 +1,48 @@
+Imports App.Layout
+Imports System.Windows.Forms
+
+''' <summary>The main window: its catalogue by group, and a chosen procedure's panel built and filled from its layout.</summary>
+Public Class MainWindowPanelTests
+    Private Shared Function MainWindow() As PASSFrm
+        IniFile.Open(IO.Path.GetTempFileName())
+        SharedState.Store = New ReportModule.ExportOptions()
+        SharedState.Store.Status = ReportModule.StatusCode.Pending
+        CatalogBuilder.Build()
+        Return New PASSFrm()
+    End Function
+
+    <Fact>
+    Public Sub CatalogueListsItsGroups()
+        Dim main As PASSFrm = MainWindow()
+        main.Show()
+        Assert.Equal(CatalogBuilder.Catalog.Capacity + 1, main.GroupListBox.Items.Count)
+        main.GroupListBox.SelectedIndex = 1
+        Assert.Equal(CatalogBuilder.Catalog.Groups(1).Name, main.HeaderLabel.Text)
+        Assert.NotEmpty(main.ProcedureListBox.Items)
+        main.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub ChosenProcedureOpensItsPanelFilledFromItsLayout()
+        Dim main As PASSFrm = MainWindow()
+        ' The panel's Load reaches App's data window for the tab font; what it raises is kept here.
+        Dim raised As New List(Of Exception)
+        Dim handler As Threading.ThreadExceptionEventHandler = Sub(s, e) raised.Add(e.Exception)
+        AddHandler Application.ThreadException, handler
+        Try
+            main.OpenProcedure(134)
+        Finally
+            RemoveHandler Application.ThreadException, handler
+        End Try
+        Dim panel As BRAVATRO.PanelFrm = SharedState.PanelForms(134)
+        Assert.Equal(45, panel.NumFields)
+        Assert.Equal(2, panel.NumTabs)
+        ' Item 21 (page 1) is a value box with default 1; item 5 a combo box with its default text.
+        Assert.Same(panel.LayoutPanel1(2), panel.Textbox1(21).Parent)
+        Assert.Equal("1", panel.Textbox1(21).Text)
+        Assert.Equal(ResourceStrings.Lookup(585577), panel.Combobox1(5).Text)
+        Assert.Equal(134, SharedState.CounterC(1))
+        panel.Dispose()
+        main.Dispose()
+    End Sub
+End Class
