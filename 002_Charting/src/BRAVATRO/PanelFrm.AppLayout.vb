@@ -71,9 +71,10 @@ Partial Public Class PanelFrm
     ''' </summary>
     Public Sub InitFromFields(ByVal items As Array, ByVal count As Integer)
         ReportSettings.Mode = 1
-        ' App's procedure table has no entries of AppLayout's procedures: an empty one stands for them.
+        ' App's procedure table has no entries of AppLayout's procedures: one named by the panel's
+        ' caption (the layout's title) stands for each.
         If ReportSettings.Entries Is Nothing OrElse UBound(ReportSettings.Entries) < ProcIdNum Then ReDim Preserve ReportSettings.Entries(ProcIdNum)
-        If ReportSettings.Entries(ProcIdNum) Is Nothing Then ReportSettings.Entries(ProcIdNum) = New ReportSettings.ProcEntry
+        If ReportSettings.Entries(ProcIdNum) Is Nothing Then ReportSettings.Entries(ProcIdNum) = New ReportSettings.ProcEntry With {.ProcName = Text}
         NumFields = count
         ReDim Field(count)
         ReDim Records(count)
