@@ -24,13 +24,13 @@ Partial Friend NotInheritable Class ChartDataBuilder
             End If
 
             ' The mean is stored with 1 and the spread statistic with 2 in the same row.
-            ExportHelpers.StoreValue(XbarTypes(_xbarIndex).xbar, 1, 1, XbarTypes(_xbarIndex).Row, _errorFlags, _cellCounts)
+            ExportHelpers.StoreResultValue(XbarTypes(_xbarIndex).xbar, 1, 1, XbarTypes(_xbarIndex).Row, _errorFlags, _cellCounts)
 
             ' RangeChart 0 stores the range; any other value stores the standard deviation.
             If _parameters.RangeChart = 0 Then
-                ExportHelpers.StoreValue(XbarTypes(_xbarIndex).Range, 2, 1, XbarTypes(_xbarIndex).Row, _errorFlags, _cellCounts)
+                ExportHelpers.StoreResultValue(XbarTypes(_xbarIndex).Range, 2, 1, XbarTypes(_xbarIndex).Row, _errorFlags, _cellCounts)
             Else
-                ExportHelpers.StoreValue(XbarTypes(_xbarIndex).StandardDeviation, 2, 1, XbarTypes(_xbarIndex).Row, _errorFlags, _cellCounts)
+                ExportHelpers.StoreResultValue(XbarTypes(_xbarIndex).StandardDeviation, 2, 1, XbarTypes(_xbarIndex).Row, _errorFlags, _cellCounts)
             End If
         Next
 
@@ -213,7 +213,7 @@ Partial Friend NotInheritable Class ChartDataBuilder
                 If Index <> Abs(XbarTypes(_pointIndex).Segment) Then Continue For
 
                 'REM ****  Capture The Xbars Of Each State For Each State For C4 Etc.  *******
-                CaptureSegmentXbars(Index, _pointIndex, ColumnIndex, _parameters, CenterTable, SigmaTable, SubgroupTable, AltCenterTable, XbarTypes, _runFlags, _panel)
+                ControlChartHelpers.EvaluateRunRules(Index, _pointIndex, ColumnIndex, _parameters, CenterTable, SigmaTable, SubgroupTable, AltCenterTable, XbarTypes, _runFlags, _panel)
                 '
                 For _lineCount = 1 To _maxRuns
                     ' Only the lowest-numbered rule that fired is recorded for a subgroup.

@@ -686,9 +686,14 @@ Partial Friend NotInheritable Class ChartReportBuilder3
         GridCells = Records
         _panel = Frm
         SetPttTitleLines()
-        BuildReport()
         BuildChartData()
+        BuildReport()
         FillChartColumns()
+    End Sub
+
+    ''' <summary>The exceptions section of the current segment (ControlChartHelpers.WriteRunExceptions).</summary>
+    Private Sub XbarRPagePlotRoutine()
+        ControlChartHelpers.WriteRunExceptions(_currentIndex, _chartParams, _xbarRecords, SampleSizes, SubgroupIds, SeriesNames, AxisLabels, _rulers, ShapeIndex, Sections, RowIndex, HeKind, _panel)
     End Sub
 End Class
 End Namespace
