@@ -48,7 +48,7 @@ Partial Public Class PASSFrm
         For i As Integer = 1 To CatalogBuilder.Catalog.Capacity
             GroupListBox.Items.Add(CatalogBuilder.Catalog.Groups(i).Name)
         Next
-        SetFormAccess(PageUtilities.AccessMode.Unset, Me, False)
+        LoadFavoritesView()
         SetFormAccess(PageUtilities.AccessMode.Selected, Me, False)
         SetFormAccess(PageUtilities.AccessMode.Locked, Me, False)
         GroupListBox.SelectedIndex = 0

@@ -23,6 +23,20 @@ Public Class MainWindowPanelTests
     End Sub
 
     <Fact>
+    Public Sub FavoritesAreListedFirstAndStoredWhenTheWindowLoads()
+        Dim main As PASSFrm = MainWindow()
+        ReDim SharedState.SingleSlot(1)
+        SharedState.SingleSlot(0) = 1
+        SharedState.SingleSlot(1) = 383
+        main.Show()
+        Assert.Equal(ResourceStrings.Lookup(229902), main.HeaderLabel.Text)
+        Assert.Equal(PASSFrm.ProcedureName(383), main.ProcedureListBox.Items(0).ToString())
+        Assert.Equal("1" & ResourceStrings.Lookup(33410) & "383", IniFile.ReadValue(IniFile.IniSections.Settings, ResourceStrings.Lookup(294600), ResourceStrings.Lookup(294621), "", 500))
+        main.Dispose()
+        ReDim SharedState.SingleSlot(0)
+    End Sub
+
+    <Fact>
     Public Sub ChosenProcedureOpensItsPanelFilledFromItsLayout()
         Dim main As PASSFrm = MainWindow()
         ' The panel's Load reaches App's data window for the tab font; what it raises is kept here.
