@@ -7,13 +7,13 @@ Partial Public Class PASSFrm
     Private Sub ShowPanel(ByVal procId As Integer)
         If SharedState.PanelForms Is Nothing Then ReDim SharedState.PanelForms(UBound(SharedState.RecordTable))
         If SharedState.PanelForms(procId) Is Nothing OrElse SharedState.PanelForms(procId).IsDisposed Then
-            Dim n As Integer, items() As SharedTypes.PanelObjType = Nothing, title As String = ""
+            Dim n As Integer, items() As SharedTypes.PanelObjType = Nothing, tabCaptions As String = ""
             Dim state As New LabelLayout.PanelState()
-            LabelLayout.BuildPanelObjects(procId, n, items, title, state)
+            LabelLayout.BuildPanelObjects(procId, n, items, tabCaptions, state)
             SharedState.PanelForms(procId) = New BRAVATRO.PanelFrm
             SharedState.PanelForms(procId).ProcIdNum = procId
-            SharedState.PanelForms(procId).Text = title
-            SharedState.PanelForms(procId).InitFromFields(items, n)
+            SharedState.PanelForms(procId).Text = ProcedureName(procId)
+            SharedState.PanelForms(procId).InitFromFields(items, n, tabCaptions)
             SharedState.PanelForms(procId).Panel_Init()
             SharedState.RecordTable(procId).Mode = 1
             LabelLayout.CopyPanelValues(items, n, SharedState.PanelForms(procId), procId)

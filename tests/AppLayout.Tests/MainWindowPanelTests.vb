@@ -51,6 +51,8 @@ Public Class MainWindowPanelTests
         Dim panel As BRAVATRO.PanelFrm = SharedState.PanelForms(134)
         Assert.Equal(45, panel.NumFields)
         Assert.Equal(2, panel.NumTabs)
+        ' The layout's name line is its tab captions.
+        Assert.Equal(ResourceStrings.Lookup(666535), panel.TabButton1(1).Text)
         ' Item 21 (page 1) is a value box with default 1; item 5 a combo box with its default text.
         Assert.Same(panel.LayoutPanel1(2), panel.Textbox1(21).Parent)
         Assert.Equal("1", panel.Textbox1(21).Text)

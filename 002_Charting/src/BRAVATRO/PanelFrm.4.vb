@@ -46,6 +46,7 @@ Partial Public NotInheritable Class PanelFrm
             End If
         Else
             LineParser.GetColumnCount(ITabCaption, " "c, NewTabCaption)
+            ReDim Preserve NewTabCaption(NumTabs)
         End If
 
         ' Arrays are 1-based and slot 0 stays unused. When Mode is not 0, NumTabs, NumFields and

@@ -63,16 +63,17 @@ Partial Public Class PanelFrm
     End Function
 
     ''' <summary>
-    ''' Takes the panel's fields from AppLayout's item records (items 1 to count, Field): each item
-    ''' in use becomes a record of its control kind on its page (Page 0 is tab 1) at its Top and
-    ''' LeftEdge, and Panel_Init, in Mode 1 (the records come from the caller), lays them out.
+    ''' Takes the panel's fields from AppLayout's item records (items 1 to count, Field) and its
+    ''' tab captions (space-separated, as the layout gives them): each item in use becomes a record
+    ''' of its control kind on its page (Page 0 is tab 1) at its Top and LeftEdge, and Panel_Init,
+    ''' in Mode 1 (the records come from the caller), lays them out.
     ''' AppLayout's kinds 43 to 45, 80 and 83 are value boxes, 70 the solve-for list, 71 to 73 a
     ''' sub-heading, title label and spacer, 81 and 82 variable combo boxes.
     ''' </summary>
-    Public Sub InitFromFields(ByVal items As Array, ByVal count As Integer)
+    Public Sub InitFromFields(ByVal items As Array, ByVal count As Integer, ByVal tabCaptions As String)
         ReportSettings.Mode = 1
         ' App's procedure table has no entries of AppLayout's procedures: one named by the panel's
-        ' caption (the layout's title) stands for each.
+        ' caption stands for each.
         If ReportSettings.Entries Is Nothing OrElse UBound(ReportSettings.Entries) < ProcIdNum Then ReDim Preserve ReportSettings.Entries(ProcIdNum)
         If ReportSettings.Entries(ProcIdNum) Is Nothing Then ReportSettings.Entries(ProcIdNum) = New ReportSettings.ProcEntry With {.ProcName = Text}
         NumFields = count
@@ -99,10 +100,7 @@ Partial Public Class PanelFrm
                 NumTabs = Math.Max(NumTabs, .Ylocation + 1)
             End With
         Next
-        ITabCaption = ""
-        For t As Integer = 1 To NumTabs
-            ITabCaption = Trim(ITabCaption & " " & CStr(t))
-        Next
+        ITabCaption = tabCaptions
     End Sub
 
     ''' <summary>A document view that loads the rich-text file DocumentPath names.</summary>
