@@ -58,6 +58,10 @@ Public Class MainWindowPanelTests
         Assert.Equal("1", panel.Textbox1(21).Text)
         Assert.Equal(ResourceStrings.Lookup(585577), panel.Combobox1(5).Text)
         Assert.Equal(134, SharedState.CounterC(1))
+        ' What is typed into a field goes to its item once the field is validated.
+        panel.Textbox1(21).Text = "2"
+        panel.ValidateChildren(ValidationConstraints.None)
+        Assert.Equal("2", CStr(panel.Field(21).V(0)))
         panel.Dispose()
         main.Dispose()
     End Sub

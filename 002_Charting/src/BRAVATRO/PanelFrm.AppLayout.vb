@@ -97,6 +97,8 @@ Partial Public Class PanelFrm
                 .RefX = Field(k).LeftEdge
                 .RefY = Field(k).Top
                 .Notes = Field(k).LblCaption
+                ' The record's values are the item's: what the panel's inputs store goes to the item.
+                .Values = Field(k).V
                 NumTabs = Math.Max(NumTabs, .Ylocation + 1)
             End With
         Next
