@@ -30,7 +30,7 @@ Partial Public NotInheritable Class GridForm
             Next
             strScratchPath = ReportSettings.LastDirectory & StringTable2.GetText(271913)
 
-            If FileHelpers.TextLength(strScratchPath) <> 0 Then
+            If FileHelpers.FileExists(strScratchPath) Then
                 ' Open text file.
                 MruFile.Open(FileHelpers.StorageFormat.Sequential, strScratchPath, False)
                 I = 0

@@ -2006,20 +2006,6 @@ Partial Public NotInheritable Class GridForm
         Me.AvailableVars.Size = New System.Drawing.Size(200, 100)
         Me.AvailableVars.TabIndex = 0
         '
-        'TrackBarZoomSlider
-        '
-        Me.TrackBarZoomSlider.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.TrackBarZoomSlider.Maximum = 4000
-        Me.TrackBarZoomSlider.Minimum = 100
-        Me.TrackBarZoomSlider.SmallChange = 10
-        Me.TrackBarZoomSlider.LargeChange = 100
-        Me.TrackBarZoomSlider.TickStyle = System.Windows.Forms.TickStyle.None
-        Me.TrackBarZoomSlider.Value = 1000
-        Me.TrackBarZoomSlider.Location = New System.Drawing.Point(0, 0)
-        Me.TrackBarZoomSlider.Name = "TrackBarZoomSlider"
-        Me.TrackBarZoomSlider.Size = New System.Drawing.Size(200, 100)
-        Me.TrackBarZoomSlider.TabIndex = 0
-        '
         'ZoomOutButton
         '
         Me.ZoomOutButton.UseVisualStyleBackColor = True
@@ -2705,6 +2691,20 @@ Partial Public NotInheritable Class GridForm
         Me.FpSpread1.Name = "FpSpread1"
         Me.FpSpread1.Size = New System.Drawing.Size(200, 100)
         Me.FpSpread1.TabIndex = 0
+        '
+        'TrackBarZoomSlider
+        '
+        Me.TrackBarZoomSlider.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TrackBarZoomSlider.Maximum = 4000
+        Me.TrackBarZoomSlider.Minimum = 100
+        Me.TrackBarZoomSlider.SmallChange = 10
+        Me.TrackBarZoomSlider.LargeChange = 100
+        Me.TrackBarZoomSlider.TickStyle = System.Windows.Forms.TickStyle.None
+        Me.TrackBarZoomSlider.Value = 1000
+        Me.TrackBarZoomSlider.Location = New System.Drawing.Point(0, 0)
+        Me.TrackBarZoomSlider.Name = "TrackBarZoomSlider"
+        Me.TrackBarZoomSlider.Size = New System.Drawing.Size(200, 100)
+        Me.TrackBarZoomSlider.TabIndex = 0
         '
         'GridForm
         '

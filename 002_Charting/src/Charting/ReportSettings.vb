@@ -160,13 +160,22 @@ Module ReportSettings
         Public Description As String
         Public DocumentPage As Integer
         Public Icon As String
-        Public Loaded As Integer
         Public ProcName As String
         Public ProcPanelCategory As Integer
         Public ProcTitle As String
         Public RuleText As String
-        Public State As Integer
+        ' Status is 1 once ShowProcedure has opened the procedure; State and Loaded read it.
         Public Status As Integer
+        Public ReadOnly Property State As Integer
+            Get
+                Return Status
+            End Get
+        End Property
+        Public ReadOnly Property Loaded As Integer
+            Get
+                Return Status
+            End Get
+        End Property
         Public TutorialId As Integer
         Public VarName As String
         Public VideoKind As Integer
@@ -279,14 +288,14 @@ Module ReportSettings
     Public DPass As Integer
     Public EditorHost As BRAVATRO.OutputFrm
     Public EncodingIndex As Integer
-    Public EntryCount As Integer
+    Public EntryCount As Integer = ProcedureCount
     Public ErrorCheck As Integer
     Public ExampleDirectory As String
     Public ExcelFilterIndex As Integer
     Public ExportCount As Integer
     Public ExportPending As Boolean
     Public ExtendedPlotDelimiter As String = ChrW(&HE008)
-    Public FavList() As String
+    Public FavList() As String = StoredFavorites()
     Public FieldDelimiter As String = ChrW(&HE009)
     Public FieldSeparator As String = ChrW(&HE00A)
     Public FieldSeparator2 As String = ChrW(&HE00B)
@@ -335,7 +344,7 @@ Module ReportSettings
     Public LineSeparator As String = ChrW(&HE014)
     Public ListDelimiter As String = ChrW(&HE015)
     Public ListSeparator As String = ChrW(&HE016)
-    Public MainPanelForms() As BRAVATRO.PanelFrm
+    Public MainPanelForms(ProcedureCount) As BRAVATRO.PanelFrm
     Public MAX_GROUP_SIZE As Integer
     Public MaxGroups As Integer
     Public MaxItems As Integer
@@ -369,9 +378,9 @@ Module ReportSettings
     Public NumG1s As Integer
     Public NumGroups As Integer
     Public NumOfSolutionButtons As Integer
-    Public NumPanelForms As Integer
+    Public NumPanelForms As Integer = ProcedureCount
     Public NumPlotSyms As Integer
-    Public NumProcs As Integer
+    Public NumProcs As Integer = ProcedureCount
     Public NumSymbolGroups As Integer
     Public NumSymbols As Integer
     Public OutputCount As Integer
@@ -381,8 +390,9 @@ Module ReportSettings
     Public PageLimit As Integer
     Public PageLineMax As Integer
     Public PageOrientation As Integer
-    Public PanelForms() As BRAVATRO.PanelFrm
-    Public Panels() As BRAVATRO.PanelFrm
+    ' The panels FrameNavigator.ShowProcedure stores in MainPanelForms, under the names their readers use.
+    Public PanelForms() As BRAVATRO.PanelFrm = MainPanelForms
+    Public Panels() As BRAVATRO.PanelFrm = MainPanelForms
     Public PanelState As Integer
     Public ParmDelimiter As String = ChrW(&HE018)
     Public ParseMode As Integer
@@ -397,10 +407,10 @@ Module ReportSettings
     Public PrimaryParseKey As Integer
     Public PrintedRowCnt As Integer
     Public ProcActiveFlag As Boolean
-    Public ProcCount As Integer
+    Public ProcCount As Integer = ProcedureCount
     Public ProgramMode As Integer
     Public ReadWriteMode As Integer
-    Public RecentItems() As String
+    Public RecentItems() As String = StoredRecentItems()
     Public ReduceRes As Integer
     Public ReferencePrefix As String
     Public ReferenceSeparator As String = ChrW(&HE01E)
@@ -453,14 +463,15 @@ Module ReportSettings
     Public TextX As String
     Public TextY As String
     Public TickmarkDelimiter As String = ChrW(&HE024)
-    Public TipTexts() As String
+    ' The windows' tooltip texts (slots 28 to 37 are read); their texts are not in the files, so they stay empty.
+    Public TipTexts(37) As String
     Public TitleL As String
     Public TitlePrefix As String
     Public TitlesDelimiter As String = ChrW(&HE025)
     Public TitlesSeparator As String = ChrW(&HE026)
     Public Tolerance As Double = 0.0000000001
     Public Tooltips() As String
-    Public ToolTipTexts() As String
+    Public ToolTipTexts() As String = TipTexts
     Public TotalWt As Double
     Public TwoDigitYearCutoff As Integer = (Globalization.CultureInfo.CurrentCulture.Calendar.TwoDigitYearMax Mod 100) + 1
     Public UnattendedMode As Boolean
@@ -518,7 +529,7 @@ Module ReportSettings
     Public LineColumnColors As New ThemeColorsType
     Public LinkMatrixColors As New ThemeColorsType
     Public PlatformFlags As New PlatformFlagsType
-    Public Entries() As ProcEntry
+    Public Entries() As ProcEntry = ProcedureCatalogue()
     Public ActiveEntry As New ProcEntry
     Public SymbolTable As New SymbolTableType
     Public Symbols() As SymbolEntry
@@ -530,7 +541,7 @@ Module ReportSettings
     Public ViewPort As System.Drawing.Rectangle
     Public IsSelect As Integer
     Public LibraryName As String = ""
-    Public ProcIdIndex() As Integer
+    Public ProcIdIndex() As Integer = {0}
     Public DataFileDialog As New OpenFileDialog
     Public LoadDlg As New OpenFileDialog
     Public OpenDialog As New OpenFileDialog
