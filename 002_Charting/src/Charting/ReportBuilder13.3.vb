@@ -21,8 +21,8 @@ Namespace Charting
 
             ' The working span is the union of the calculation rows and the charted rows, after
             ' both are clamped to RowStop.
-            ClampRows(_chartParams.RowStop, _chartParams.CalcRows)
-            ClampRows(_chartParams.RowStop, _chartParams.ChartRows)
+            ControlChartHelpers.ComputeRowRange(_chartParams.RowStop, _chartParams.CalcRows)
+            ControlChartHelpers.ComputeRowRange(_chartParams.RowStop, _chartParams.ChartRows)
             _chartParams.First = _chartParams.CalcRows.First
             _chartParams.Last = _chartParams.CalcRows.Last
             If _chartParams.ChartRows.Last > _chartParams.Last Then _chartParams.Last = _chartParams.ChartRows.Last
@@ -362,14 +362,14 @@ Namespace Charting
                 ReDim _commandNames(_chartParams.Last)
                 ReDim _optionNames(_chartParams.Last)
                 ' Record input reads rows First to Last, keeping only rows that pass TryAdvance
-                ' and IsRowSelected.
+                ' and RowInUse.
                 For _binCount = _chartParams.First To _chartParams.Last
                     If (_binCount Mod 1000 = 0) Then
                         AppHelpers.Tick()
                         RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & _binCount)
                     End If
                     If ConditionChecker.TryAdvance(_binCount) Then
-                        _isRowIncluded = IsRowSelected(_binCount)
+                        _isRowIncluded = ControlChartHelpers.RowInUse(_binCount, _chartParams)
                         If _isRowIncluded Then
                             ExportHelpers.ApplyRowValues(_binCount, _focusIndex, _valueItems, _pendingValues, _tableIndex)
                             If _tableIndex <> 0 Then

@@ -25,7 +25,7 @@ Partial Friend NotInheritable Class ReportBuilder13
             ' source row.
             For _binCount = _chartParams.First To _chartParams.Last
                 If ConditionChecker.TryAdvance(_binCount) Then
-                    _isRowIncluded = IsRowComplete(_binCount)
+                    _isRowIncluded = ControlChartHelpers.RowInUse(_binCount, _chartParams)
                     If _isRowIncluded Then
                         If _isDirty Then
                             NumInSub = 1
@@ -65,7 +65,7 @@ Partial Friend NotInheritable Class ReportBuilder13
             _groupCount2 = 1
             For _binCount = _chartParams.First To _chartParams.Last
                 If ConditionChecker.TryAdvance(_binCount) Then
-                    _isRowIncluded = IsRowComplete(_binCount)
+                    _isRowIncluded = ControlChartHelpers.RowInUse(_binCount, _chartParams)
                     If _isRowIncluded Then
                         NumInSub = NumInSub + 1
                         If NumInSub > _chartParams.SubgroupSize Then
@@ -119,7 +119,7 @@ Partial Friend NotInheritable Class ReportBuilder13
             '  Changing Subgroups
             For _binCount = _chartParams.First To _chartParams.Last
                 If ConditionChecker.TryAdvance(_binCount) Then
-                    _isRowIncluded = IsRowComplete(_binCount)
+                    _isRowIncluded = ControlChartHelpers.RowInUse(_binCount, _chartParams)
                     If _isRowIncluded Then
                         If _isDirty Then
                             s1.Row = _binCount
@@ -196,7 +196,7 @@ Partial Friend NotInheritable Class ReportBuilder13
             j = 0
             For _binCount = _chartParams.First To _chartParams.Last
                 If ConditionChecker.TryAdvance(_binCount) Then
-                    _isRowIncluded = IsRowComplete(_binCount)
+                    _isRowIncluded = ControlChartHelpers.RowInUse(_binCount, _chartParams)
                     If _isRowIncluded Then
                         ' The rollover rule matches the one in ComputeSubgroupSizes, so i never
                         ' exceeds _groupCount2.

@@ -21,8 +21,8 @@ Namespace Charting
                     _chartParams.Mean(_segmentNumber) = _meanTable(_segmentNumber, 1)
                 End If
                 _chartParams.Sigma(_segmentNumber) = _rangeValues(_segmentNumber, _limitMode)
-                _chartParams.PercentUpper(_segmentNumber) = 0
-                _chartParams.PercentLower(_segmentNumber) = 0
+                _chartParams.PrcntUs(_segmentNumber) = 0
+                _chartParams.PrcntLs(_segmentNumber) = 0
                 ' The 3-sigma limits are only set for a positive sigma. The 4-sigma limits are
                 ' always set and equal the mean when sigma is 0.
                 If _chartParams.Sigma(_segmentNumber) > 0 Then
@@ -78,10 +78,10 @@ Namespace Charting
                                 End If
                                 If Not isMissing Then
                                     If ((_chartParams.UpperSpecFlag = -1) AndAlso (_kurtosisValue > _chartParams.UpperSpec)) Then
-                                        _chartParams.PercentUpper(_segmentNumber) = _chartParams.PercentUpper(_segmentNumber) + 1
+                                        _chartParams.PrcntUs(_segmentNumber) = _chartParams.PrcntUs(_segmentNumber) + 1
                                     End If
                                     If ((_chartParams.LowerSpecFlag) AndAlso (_kurtosisValue < _chartParams.LowerSpec)) Then
-                                        _chartParams.PercentLower(_segmentNumber) = _chartParams.PercentLower(_segmentNumber) + 1
+                                        _chartParams.PrcntLs(_segmentNumber) = _chartParams.PrcntLs(_segmentNumber) + 1
                                     End If
                                     _dropIndex += 1
                                     ' The value buffer grows in steps of 100 rather than once per
@@ -122,10 +122,10 @@ Namespace Charting
                 If _chartParams.capcount(_segmentNumber) > 0 Then
                     ' Raw out-of-spec counts are kept here before the lines below turn them into
                     ' percentages. For example, 3 of 150 becomes 2.
-                    _sortOrders(_segmentNumber) = _chartParams.PercentUpper(_segmentNumber)
-                    _sortKeys(_segmentNumber) = _chartParams.PercentLower(_segmentNumber)
-                    _chartParams.PercentUpper(_segmentNumber) = _chartParams.PercentUpper(_segmentNumber) / _chartParams.capcount(_segmentNumber) * 100
-                    _chartParams.PercentLower(_segmentNumber) = _chartParams.PercentLower(_segmentNumber) / _chartParams.capcount(_segmentNumber) * 100
+                    _sortOrders(_segmentNumber) = _chartParams.PrcntUs(_segmentNumber)
+                    _sortKeys(_segmentNumber) = _chartParams.PrcntLs(_segmentNumber)
+                    _chartParams.PrcntUs(_segmentNumber) = _chartParams.PrcntUs(_segmentNumber) / _chartParams.capcount(_segmentNumber) * 100
+                    _chartParams.PrcntLs(_segmentNumber) = _chartParams.PrcntLs(_segmentNumber) / _chartParams.capcount(_segmentNumber) * 100
                     _baselineValue = 0
                     _cursorIndex = 2
                     ' Bin slots 2..8 are stored as bins 1..7. Inner edges come from _sortedValues
@@ -207,18 +207,18 @@ Namespace Charting
                     If (_chartParams.LowerSpecFlag = -1 And _chartParams.UpperSpecFlag = -1) Then
                         ' (zupper - zlower) / 6 equals (USL - LSL) / (6 sigma). For example, USL
                         ' 13, LSL 7 and sigma 1 give Cp = 1.
-                        _chartParams.Cp(_segmentNumber) = (_chartParams.zupper(_segmentNumber) - _chartParams.zlower(_segmentNumber)) / 6
+                        _chartParams.CpValues(_segmentNumber) = (_chartParams.zupper(_segmentNumber) - _chartParams.zlower(_segmentNumber)) / 6
                         If _chartParams.capcount(_segmentNumber) > 1 Then
                             _bottomMargin = _chartParams.capcount(_segmentNumber) - 1
                             ' Cp limits scale Cp by Sqrt(chi-square quantile / nu), using
                             ' _rangeValue split evenly between the two tails.
                             _lowerLimit = MathHelper2.InverseChiSquare(_rangeValue / 2, _chartParams.capcount(_segmentNumber) - 1)
                             _upperLimit = MathHelper2.InverseChiSquare(1 - _rangeValue / 2, _chartParams.capcount(_segmentNumber) - 1)
-                            _chartParams.cpLower(_segmentNumber) = _chartParams.Cp(_segmentNumber) * Sqrt(Abs(_lowerLimit / _bottomMargin))
-                            _chartParams.cpUpper(_segmentNumber) = _chartParams.Cp(_segmentNumber) * Sqrt(Abs(_upperLimit / _bottomMargin))
+                            _chartParams.cpLower(_segmentNumber) = _chartParams.CpValues(_segmentNumber) * Sqrt(Abs(_lowerLimit / _bottomMargin))
+                            _chartParams.cpUpper(_segmentNumber) = _chartParams.CpValues(_segmentNumber) * Sqrt(Abs(_upperLimit / _bottomMargin))
                         End If
                         If _chartParams.TargetFlag = -1 Then
-                            _horizontalScale = _chartParams.Cp(_segmentNumber) / Sqrt(1 + ((_chartParams.Mean(_segmentNumber) - _chartParams.Target) / _chartParams.Sigma(_segmentNumber)) ^ 2)
+                            _horizontalScale = _chartParams.CpValues(_segmentNumber) / Sqrt(1 + ((_chartParams.Mean(_segmentNumber) - _chartParams.Target) / _chartParams.Sigma(_segmentNumber)) ^ 2)
                         End If
                     End If
                 End If

@@ -79,13 +79,13 @@ Partial Friend NotInheritable Class ReportBuilder13
                 AppHelpers.Tick()
                 RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(_processedCount))
             End If
-            ExportHelpers.WriteCell(_bars(_processedCount).xbar, 1, 1, _bars(_processedCount).Row, _fillIndices, _cellMatrix)
+            ExportHelpers.StoreResultValue(_bars(_processedCount).xbar, 1, 1, _bars(_processedCount).Row, _fillIndices, _cellMatrix)
             ' Column 1 holds X-bar. Column 2 holds the range when RangeChart = 0 and the standard
             ' deviation otherwise.
             If _chartParams.RangeChart = 0 Then
-                ExportHelpers.WriteCell(_bars(_processedCount).Range, 2, 1, _bars(_processedCount).Row, _fillIndices, _cellMatrix)
+                ExportHelpers.StoreResultValue(_bars(_processedCount).Range, 2, 1, _bars(_processedCount).Row, _fillIndices, _cellMatrix)
             Else
-                ExportHelpers.WriteCell(_bars(_processedCount).StandardDeviation, 2, 1, _bars(_processedCount).Row, _fillIndices, _cellMatrix)
+                ExportHelpers.StoreResultValue(_bars(_processedCount).StandardDeviation, 2, 1, _bars(_processedCount).Row, _fillIndices, _cellMatrix)
             End If
         Next
     End Sub

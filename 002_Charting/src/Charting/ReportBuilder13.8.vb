@@ -134,10 +134,10 @@ Namespace Charting
                 ' _sortOrders. The outside and inside rows add these two together, so they must
                 ' stay paired this way. Counts print as "count", separator, "total".
                 _rawParams(1) = _sortKeys(_segmentNumber).ToString() & ResourceStrings.GetString(175667) & _chartParams.capcount(_segmentNumber).ToString()
-                _rawParams(2) = FormatHelpers.FormatNumber(_chartParams.PercentLower(_segmentNumber), ResourceStrings.GetString(804723)) & ResourceStrings.GetString(29083)
+                _rawParams(2) = FormatHelpers.FormatNumber(_chartParams.PrcntLs(_segmentNumber), ResourceStrings.GetString(804723)) & ResourceStrings.GetString(29083)
                 ' The observed percent becomes parts per million by multiplying by 10,000. For
                 ' example, 0.25% gives 2,500 ppm.
-                _rawParams(3) = FormatHelpers.FormatNumber(_chartParams.PercentLower(_segmentNumber) * 10000, ResourceStrings.GetString(804256))
+                _rawParams(3) = FormatHelpers.FormatNumber(_chartParams.PrcntLs(_segmentNumber) * 10000, ResourceStrings.GetString(804256))
                 ' NormalProbability(zlower) is used as the fraction expected below the lower
                 ' limit. Multiplying by 100 gives percent and by 1,000,000 gives ppm. For example,
                 ' 0.00135 gives 0.135% and 1,350 ppm.
@@ -163,8 +163,8 @@ Namespace Charting
 
             If _chartParams.UpperSpecFlag = -1 Then
                 _rawParams(1) = _sortOrders(_segmentNumber).ToString() & ResourceStrings.GetString(175667) & _chartParams.capcount(_segmentNumber).ToString()
-                _rawParams(2) = FormatHelpers.FormatNumber(_chartParams.PercentUpper(_segmentNumber), ResourceStrings.GetString(804723)) & ResourceStrings.GetString(29083)
-                _rawParams(3) = FormatHelpers.FormatNumber(_chartParams.PercentUpper(_segmentNumber) * 10000, ResourceStrings.GetString(804256))
+                _rawParams(2) = FormatHelpers.FormatNumber(_chartParams.PrcntUs(_segmentNumber), ResourceStrings.GetString(804723)) & ResourceStrings.GetString(29083)
+                _rawParams(3) = FormatHelpers.FormatNumber(_chartParams.PrcntUs(_segmentNumber) * 10000, ResourceStrings.GetString(804256))
                 ' The fraction above the upper limit is the complement of the cumulative value at
                 ' zupper. For example, 0.99865 leaves 0.00135, which is 0.135% and 1,350 ppm.
                 _rawParams(4) = FormatHelpers.FormatNumber(100 * (1 - MathHelper2.NormalProbability(_chartParams.zupper(_segmentNumber))), ResourceStrings.GetString(804723)) & ResourceStrings.GetString(29083)
@@ -192,7 +192,7 @@ Namespace Charting
             ' the row is placeholder text.
             If _chartParams.LowerSpecFlag = -1 And _chartParams.UpperSpecFlag = -1 Then
                 outCount = _sortOrders(_segmentNumber) + _sortKeys(_segmentNumber)
-                outPercent = _chartParams.PercentLower(_segmentNumber) + _chartParams.PercentUpper(_segmentNumber)
+                outPercent = _chartParams.PrcntLs(_segmentNumber) + _chartParams.PrcntUs(_segmentNumber)
                 ' The expected outside percent is the sum of both tails. For example, 0.135% +
                 ' 0.135% = 0.27%.
                 expectedOutPercent = 100 * MathHelper2.NormalProbability(_chartParams.zlower(_segmentNumber)) + 100 * (1 - MathHelper2.NormalProbability(_chartParams.zupper(_segmentNumber)))
@@ -230,7 +230,7 @@ Namespace Charting
                 ' CInt, which rounds to the nearest integer.
                 inCount = CInt(_chartParams.capcount(_segmentNumber) - _sortOrders(_segmentNumber) - _sortKeys(_segmentNumber))
                 ' For example, 0.5% below and 1.2% above leave 98.3% inside.
-                inPercent = 100 - _chartParams.PercentLower(_segmentNumber) - _chartParams.PercentUpper(_segmentNumber)
+                inPercent = 100 - _chartParams.PrcntLs(_segmentNumber) - _chartParams.PrcntUs(_segmentNumber)
                 ' This equals 100 × (cumulative at zupper − cumulative at zlower). For example,
                 ' 0.00135 and 0.99865 give 99.73%.
                 expectedInPercent = 100 - 100 * MathHelper2.NormalProbability(_chartParams.zlower(_segmentNumber)) - 100 * (1 - MathHelper2.NormalProbability(_chartParams.zupper(_segmentNumber)))
@@ -279,7 +279,7 @@ Namespace Charting
             ' Cp and its lower and upper parts need both limits. The row driven by
             ' _horizontalScale also needs both limits.
             If _chartParams.LowerSpecFlag = -1 And _chartParams.UpperSpecFlag = -1 Then
-                _rawParams(1) = FormatHelpers.FormatNumber(_chartParams.Cp(_segmentNumber), ResourceStrings.GetString(802553))
+                _rawParams(1) = FormatHelpers.FormatNumber(_chartParams.CpValues(_segmentNumber), ResourceStrings.GetString(802553))
                 _rawParams(2) = FormatHelpers.FormatNumber(_chartParams.cpLower(_segmentNumber), ResourceStrings.GetString(802553))
                 _rawParams(3) = FormatHelpers.FormatNumber(_chartParams.cpUpper(_segmentNumber), ResourceStrings.GetString(802553))
                 _rawParams(5) = FormatHelpers.FormatNumber(_chartParams.cpkLower(_segmentNumber), ResourceStrings.GetString(802553))
