@@ -22,7 +22,7 @@ Friend NotInheritable Partial Class ReportBuilder3
             ' If value is not missing then continue on
             '
             If ConditionChecker.TryAdvance(ModelIndex) Then
-                Call ExportHelpers.FillValueArrays(ModelIndex, CandidateCount, ColumnSpecs, DataRows, ReadStatus)
+                Call ExportHelpers.ApplyRowValues(ModelIndex, CandidateCount, ColumnSpecs, DataRows, ReadStatus)
                 If ReadStatus = 0 Then
                     ' Counts the rows actually used. Rows that fail the read add nothing here or
                     ' to the sums.
@@ -65,7 +65,7 @@ Friend NotInheritable Partial Class ReportBuilder3
             ' If value is not missing then continue on
             '
             If ConditionChecker.TryAdvance(ModelIndex) Then
-                Call ExportHelpers.FillValueArrays(ModelIndex, CandidateCount, ColumnSpecs, DataRows, ReadStatus)
+                Call ExportHelpers.ApplyRowValues(ModelIndex, CandidateCount, ColumnSpecs, DataRows, ReadStatus)
                 If ReadStatus = 0 Then
                     For Index = 1 To CandidateCount
                         Coefficients(Index) = CDbl(DataRows(ColumnSpecs(Index).VarNo))

@@ -109,7 +109,7 @@ Partial Friend NotInheritable Class ReportBuilder3
             If Tolerances.PageLayout.LineCount >= ReportSettings.LayoutSettings.MaxCount And ColumnIndex2 < PredictorCount Then HeaderPending = 0
         Next ColumnIndex2
         ReportPrinter.Commit(Header)
-        EndSection()
+        ReportPrinter.EndTable(Header)
 
     End Sub
 
@@ -162,7 +162,7 @@ Partial Friend NotInheritable Class ReportBuilder3
         MatrixPrinter.PrintMatrixTable(0, PrintSettings, Basis, ColumnHeaders, ColumnHeaders, ColumnHeaders, Header)
 
         ReportPrinter.Commit(Header)
-        EndSection()
+        ReportPrinter.EndTable(Header)
 
     End Sub
 
@@ -231,7 +231,7 @@ Partial Friend NotInheritable Class ReportBuilder3
         ' The closing note follows the last row and is committed with it.
         ReportPrinter.WriteCell(Messages(61), 0, Header)
         ReportPrinter.Commit(Header)
-        EndSection()
+        ReportPrinter.EndTable(Header)
 
     End Sub
 

@@ -139,7 +139,7 @@ Namespace Charting
             Next
 
             Call ReportPrinter.Commit(Header)
-            Call AddGraphsAndCompleteSSForNoData()
+            Call ReportPrinter.EndTable(Header)
 
         End Sub
 

@@ -86,7 +86,7 @@ Partial Friend NotInheritable Class ReportBuilder3
 		Call MatrixPrinter.PrintMatrixTable(0, PrintSettings, CrossMatrix, RowLabels, ColumnHeaders, ColumnHeaders, Header)
 		Call ReportPrinter.Commit(Header)
 		
-		Call FinishReport()
+		Call ReportPrinter.EndTable(Header)
 		
 	End Sub
 	
@@ -151,7 +151,7 @@ Partial Friend NotInheritable Class ReportBuilder3
 		
 		Call MatrixPrinter.PrintMatrixTable(0, PrintSettings, ExpandedMatrix, RowLabels, ColumnHeaders, ColumnHeaders, Header)
 		Call ReportPrinter.Commit(Header)
-		Call FinishReport()
+		Call ReportPrinter.EndTable(Header)
 		
 	End Sub
 	

@@ -106,7 +106,7 @@ Partial Friend NotInheritable Class ReportBuilder3
 							ExportHelpers.SetCellValue(ResultMatrix(ModelIndex, Index), ModelIndex, _factorBuffer(Index).Var.VarNo)
 						Else
 							' Models not flagged valid get an empty cell instead of a value.
-							ExportHelpers.ApplyBandText("", ModelIndex, _factorBuffer(Index).Var.VarNo)
+							ExportHelpers.SetCellValue("", ModelIndex, _factorBuffer(Index).Var.VarNo)
 						End If
 					End If
 				Next
@@ -115,7 +115,7 @@ Partial Friend NotInheritable Class ReportBuilder3
 						If ModelFlags(ModelIndex) = 1 Then
 							ExportHelpers.SetCellValue(ResultMatrix(ModelIndex, Index + HalfColumnCount), ModelIndex, _factorSet(Index).Var.VarNo)
 						Else
-							ExportHelpers.ApplyBandText("", ModelIndex, _factorSet(Index).Var.VarNo)
+							ExportHelpers.SetCellValue("", ModelIndex, _factorSet(Index).Var.VarNo)
 						End If
 					End If
 				Next
