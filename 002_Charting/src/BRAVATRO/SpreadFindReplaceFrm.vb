@@ -197,7 +197,7 @@ Partial Public NotInheritable Class SpreadFindReplaceFrm
 
         Dim CVal As Object = ExportHelpers.GetCellValue(GridForm.DataSheet, R, C)
         Select Case VarType(CVal)
-            Case VbVarType.vbInteger, VbVarType.vbLong, VbVarType.vbSingle, VbVarType.vbDouble, VbVarType.vbCurrency
+            Case VariantType.Integer, VariantType.Long, VariantType.Single, VariantType.Double, VariantType.Currency
                 ' A numeric value equal to -1.7E+308 is treated the same as an empty cell.
                 If CVal = -1.7E+308 Then
                     MeetsCritaria = 3           '(empty)
@@ -206,12 +206,12 @@ Partial Public NotInheritable Class SpreadFindReplaceFrm
                     MeetsCritaria = 1           'Numbers 
                     StrCellVal = CStr(CVal)
                 End If
-            Case VbVarType.vbDate
+            Case VariantType.Date
                 MeetsCritaria = 4           'Date Type
                 ' Dates and numbers are compared as their CStr text, so matching follows the
                 ' current culture's formatting.
                 StrCellVal = CStr(CVal)
-            Case VbVarType.vbString 'String 2
+            Case VariantType.String 'String 2
                 MeetsCritaria = 2           'Any Alpha Character
                 StrCellVal = CStr(CVal)
             Case Else   'Everything else (empty)
@@ -336,10 +336,10 @@ Partial Public NotInheritable Class SpreadFindReplaceFrm
                     EndRow = R - 1
                 End If
                 If IsColumnSearchable(I) Then
-                    ExportHelpers.ShowInActionMsg("Looking in row " & CStr(I), True, True)
+                    ExportHelpers.ShowStatus("Looking in row " & CStr(I), True, True)
                     For J As Integer = StartRow To EndRow
                         If J Mod 10000 = 0 Then
-                            ExportHelpers.ShowInActionMsg("Looking in row " & CStr(I) & " of " & CStr(J), True, True)
+                            ExportHelpers.ShowStatus("Looking in row " & CStr(I) & " of " & CStr(J), True, True)
                         End If
                         CheckCell(BMatch, J, I)
                         If BMatch Then
@@ -394,10 +394,10 @@ Partial Public NotInheritable Class SpreadFindReplaceFrm
         Dim J As Integer
         For J = Tscol To Ecol
             If IsColumnSearchable(J) Then
-                ExportHelpers.ShowInActionMsg("Looking in row " & CStr(J), True, True)
+                ExportHelpers.ShowStatus("Looking in row " & CStr(J), True, True)
                 For I = Srow To Erow
                     If I Mod 10000 = 0 Then
-                        ExportHelpers.ShowInActionMsg("Looking in row " & CStr(J) & " of " & CStr(I), True, True)
+                        ExportHelpers.ShowStatus("Looking in row " & CStr(J) & " of " & CStr(I), True, True)
                     End If
                     CheckCell(BMatch, I, J)
                     If BMatch Then
@@ -437,7 +437,7 @@ Partial Public NotInheritable Class SpreadFindReplaceFrm
         With GridForm.DataSheet 'selected cell or range
             Dim Rows As Integer = .NonEmptyRowCount
             Dim Cols As Integer = .NonEmptyColumnCount
-            Dim Sel As FarPoint.Win.Spread.Model.CellRange = SpreadHelpers.CellRangeSelected(GridForm.DataSheet, 0)
+            Dim Sel As FarPoint.Win.Spread.Model.CellRange = SpreadHelpers.GetSelectionRange(GridForm.DataSheet, 0)
             If Sel Is Nothing Then
                 Sel = New FarPoint.Win.Spread.Model.CellRange(.ActiveRowIndex, .ActiveColumnIndex, 1, 1)
             End If
@@ -550,6 +550,29 @@ Partial Public NotInheritable Class SpreadFindReplaceFrm
                 GetSCinfo()
                 ReplaceAll(False)
         End Select
+    End Sub
+
+    ''' <summary>The Find What box takes the focus, its text selected.</summary>
+    Private Sub SetInputFocus()
+        ParmComboBox.Focus()
+        ParmComboBox.SelectAll()
+    End Sub
+
+    ''' <summary>Hidden columns (1-based col) are not searched.</summary>
+    Private Function IsColumnSearchable(ByVal col As Integer) As Boolean
+        Return GridForm.DataSheet.Columns(col - 1).Visible
+    End Function
+
+    ' The settings that CheckCell and the replace read are kept from the controls once the form is loaded.
+    Private Sub Settings_Changed(ByVal sender As Object, ByVal e As System.EventArgs) Handles ParmComboBox.TextChanged, ComboBox_Replace.TextChanged, ChkBox_MatchCase.CheckedChanged, ChkBox_MatchContents.CheckedChanged, ComboBox_Find.SelectedIndexChanged
+        If Not BFrmLoaded Then Exit Sub
+        With GridForm.Preferences
+            .FindWhat = ParmComboBox.Text
+            .ReplaceWith = ComboBox_Replace.Text
+            .MatchCase = ChkBox_MatchCase.CheckState
+            .MatchEntireCell = ChkBox_MatchContents.CheckState
+            .FindSCol = ComboBox_Find.SelectedIndex
+        End With
     End Sub
 End Class
 End Namespace

@@ -30,7 +30,7 @@ Public NotInheritable Class SpreadStackDataFrm
 
         'Retrieve the grid form and position this form accordingly.
         myGridHost = AppContext.ChartFormFactory
-        myGrdFrm = myGridHost.GetGridForm()
+        myGrdFrm = myGridHost.GetMainForm()
         Call AppHelpers.PositionForm(CType(3, AppHelpers.FormPosition), myGrdFrm, Me)
         Call myGridHost.SetFrmState(CType(myGrdFrm, GridForm))
 
@@ -151,7 +151,7 @@ Public NotInheritable Class SpreadStackDataFrm
                     End If
 
                     'Get the maximum number of rows.
-                    myRowCount = AppContext.ChartFormFactory.GetMainForm().GetActiveSheet().NonEmptyRowCount
+                    myRowCount = AppContext.ChartFormFactory.GetMainForm().DataSheet.NonEmptyRowCount
                     ' MaxRowCount is the deepest last filled row over all stack columns. Shorter
                     ' columns are read past their end. For example, with columns filled to 10 and
                     ' 7 rows, MaxRowCount is 10, and the shorter column adds 3 empty values unless
@@ -220,7 +220,7 @@ Public NotInheritable Class SpreadStackDataFrm
                 ' so every column of the block fits at indices 1 to ReplicateColumn.
                 For n = .FirstResultColIndex To .LowestColAfterStack
                     If n <= ReportSettings.SortColumnIndex Then
-                        If (AppContext.ChartFormFactory.GetMainForm().GetActiveSheet().Columns(n - 1).Locked) Then
+                        If (AppContext.ChartFormFactory.GetMainForm().DataSheet.Columns(n - 1).Locked) Then
                             ArrCount = ArrCount + 1
                             ArrIndex(ArrCount) = n
                         End If
@@ -273,7 +273,7 @@ Public NotInheritable Class SpreadStackDataFrm
                 ' result columns. Any value above zero means existing data would be overwritten.
                 For n = .FirstResultColIndex To .LowestColAfterStack
                     If n <= ReportSettings.SortColumnIndex Then
-                        myRowCount = AppContext.ChartFormFactory.GetMainForm().GetActiveSheet().NonEmptyRowCount
+                        myRowCount = AppContext.ChartFormFactory.GetMainForm().DataSheet.NonEmptyRowCount
                         myLastRow = ExportHelpers.FindLastFilledRow(n, myRowCount)
                         .MaxNumStackBlankCells = MathHelper.Max(.MaxNumStackBlankCells, myLastRow)
                     End If
@@ -289,12 +289,12 @@ Public NotInheritable Class SpreadStackDataFrm
             End With
             ' The stacking runs through the undo manager so that it can be undone.
             myUndoAction = New RowHeaderUndoAction(myStackObj)
-            Call AppContext.ChartFormFactory.GetMainForm().GetSpreadFormObj().UndoManager.PerformUndoAction(myUndoAction)
+            Call AppContext.ChartFormFactory.GetMainForm().FpSpread1.UndoManager.PerformUndoAction(myUndoAction)
             ReportSettings.Mode = 0
         Catch ex As Exception
             ' Unexpected exceptions go to the general handler. Only the validation failures below
             ' reach ErrorHandler.
-            Call LineParser.HandleProcedureError()
+            Call LineParser.ReportProgramError()
         End Try
         Exit Sub
 
@@ -311,7 +311,7 @@ ErrorHandler:
     Friend Sub FillSpreadRows(ByRef myStackObj As ImportSettings.HeaderBlockSnapshot)
         Dim n As Integer
         If myStackObj.TotalNumStackColumns > 0 And myStackObj.FirstResultColIndex > 0 Then
-            AppContext.ChartFormFactory.GetMainForm().ChangeAllColumnWidths(myStackObj.TotalNumColumns, 1000)
+            AppContext.ChartFormFactory.GetMainForm().EnsureRowCount(myStackObj.TotalNumColumns, 1000)
             Dim i As Integer
             For i = 1 To myStackObj.NumberOfReplicates
                 Select Case myStackObj.StackType
@@ -320,7 +320,7 @@ ErrorHandler:
                         If myStackObj.RemoveMissingVals = True Then
                             For j = 1 To myStackObj.MaxRowCount
                                 For x = 1 To myStackObj.TotalNumStackColumns
-                                    Dim myCell As Object = ExportHelpers.GetCellValue(AppContext.ChartFormFactory.GetMainForm().GetActiveSheet(), j, myStackObj.StackingColumns(x))
+                                    Dim myCell As Object = ExportHelpers.GetCellValue(AppContext.ChartFormFactory.GetMainForm().DataSheet, j, myStackObj.StackingColumns(x))
                                     If myCell IsNot Nothing Then
                                         n = n + 1
                                         WriteCellValue(myCell, n, x, j, myStackObj)
@@ -336,7 +336,7 @@ ErrorHandler:
                             For j = 1 To myStackObj.MaxRowCount
                                 For x = 1 To myStackObj.TotalNumStackColumns
                                     n = n + 1
-                                    Dim myCellVal As Object = ExportHelpers.GetCellValue(AppContext.ChartFormFactory.GetMainForm().GetActiveSheet(), j, myStackObj.StackingColumns(x))
+                                    Dim myCellVal As Object = ExportHelpers.GetCellValue(AppContext.ChartFormFactory.GetMainForm().DataSheet, j, myStackObj.StackingColumns(x))
                                     WriteCellValue(myCellVal, n, x, j, myStackObj)
                                 Next x
                             Next j
@@ -347,7 +347,7 @@ ErrorHandler:
                         If myStackObj.RemoveMissingVals = True Then
                             For j = 1 To myStackObj.TotalNumStackColumns
                                 For x = 1 To myStackObj.MaxRowCount
-                                    Dim myVal As Object = ExportHelpers.GetCellValue(AppContext.ChartFormFactory.GetMainForm().GetActiveSheet(), x, myStackObj.StackingColumns(j))
+                                    Dim myVal As Object = ExportHelpers.GetCellValue(AppContext.ChartFormFactory.GetMainForm().DataSheet, x, myStackObj.StackingColumns(j))
                                     If myVal IsNot Nothing Then
                                         n = n + 1
                                         WriteCellValue(myVal, n, j, x, myStackObj)
@@ -360,7 +360,7 @@ ErrorHandler:
                             For j = 1 To myStackObj.TotalNumStackColumns
                                 For x = 1 To myStackObj.MaxRowCount
                                     n = n + 1
-                                    Dim myCellVal As Object = ExportHelpers.GetCellValue(AppContext.ChartFormFactory.GetMainForm().GetActiveSheet(), x, myStackObj.StackingColumns(j))
+                                    Dim myCellVal As Object = ExportHelpers.GetCellValue(AppContext.ChartFormFactory.GetMainForm().DataSheet, x, myStackObj.StackingColumns(j))
                                     WriteCellValue(myCellVal, n, j, x, myStackObj)
                                 Next x
                             Next j
@@ -373,7 +373,7 @@ ErrorHandler:
             ' Clears the block below the new data for as many rows as the old data reached, so no
             ' old values remain under the new block. The sheet's columns are zero-based, hence
             ' FirstResultColIndex - 1.
-            AppContext.ChartFormFactory.GetMainForm().GetActiveSheet().ClearRange(n, myStackObj.FirstResultColIndex - 1, myStackObj.MaxNumStackBlankCells, myStackObj.ReplicateColumn, True)
+            AppContext.ChartFormFactory.GetMainForm().DataSheet.ClearRange(n, myStackObj.FirstResultColIndex - 1, myStackObj.MaxNumStackBlankCells, myStackObj.ReplicateColumn, True)
         End If
     End Sub
     ''' <summary>
@@ -386,24 +386,24 @@ ErrorHandler:
             ' Labels go first, then the column name, then the value last. With first = 5, 2 labels
             ' and names stored: labels in 5 and 6, name in 7, value in 8.
             Case ImportSettings.LabelDeterminesOrder.NumBeforeReplicate
-                ExportHelpers.SetCellValueSafe(AppContext.ChartFormFactory.GetMainForm().GetActiveSheet(), n, myStackObj.FirstResultColIndex + myStackObj.ReplicateColumn - 1, myCell)
+                ExportHelpers.SetCellValueSafe(AppContext.ChartFormFactory.GetMainForm().DataSheet, n, myStackObj.FirstResultColIndex + myStackObj.ReplicateColumn - 1, myCell)
                 For i = 1 To myStackObj.TotalNumLabelColumns
-                    myResultCell = ExportHelpers.GetCellValue(AppContext.ChartFormFactory.GetMainForm().GetActiveSheet(), x, myStackObj.LabelColumns(i))
-                    ExportHelpers.SetCellValueSafe(AppContext.ChartFormFactory.GetMainForm().GetActiveSheet(), n, myStackObj.FirstResultColIndex + i - 1, myResultCell)
+                    myResultCell = ExportHelpers.GetCellValue(AppContext.ChartFormFactory.GetMainForm().DataSheet, x, myStackObj.LabelColumns(i))
+                    ExportHelpers.SetCellValueSafe(AppContext.ChartFormFactory.GetMainForm().DataSheet, n, myStackObj.FirstResultColIndex + i - 1, myResultCell)
                 Next i
                 If myStackObj.StoreColNamesAsLabels Then
-                    ExportHelpers.SetCellValueSafe(AppContext.ChartFormFactory.GetMainForm().GetActiveSheet(), n, myStackObj.FirstResultColIndex + myStackObj.ReplicateColumn - 2, ReportSettings.ColumnNames(myStackObj.StackingColumns(k)))
+                    ExportHelpers.SetCellValueSafe(AppContext.ChartFormFactory.GetMainForm().DataSheet, n, myStackObj.FirstResultColIndex + myStackObj.ReplicateColumn - 2, ReportSettings.ColumnNames(myStackObj.StackingColumns(k)))
                 End If
             ' The value goes first, then the labels, then the name last. With first = 5: value in
             ' 5, labels in 6 and 7, name in 8.
             Case ImportSettings.LabelDeterminesOrder.NumAfterReplicate
-                ExportHelpers.SetCellValueSafe(AppContext.ChartFormFactory.GetMainForm().GetActiveSheet(), n, myStackObj.FirstResultColIndex, myCell)
+                ExportHelpers.SetCellValueSafe(AppContext.ChartFormFactory.GetMainForm().DataSheet, n, myStackObj.FirstResultColIndex, myCell)
                 For i = 1 To myStackObj.TotalNumLabelColumns
-                    myResultCell = ExportHelpers.GetCellValue(AppContext.ChartFormFactory.GetMainForm().GetActiveSheet(), x, myStackObj.LabelColumns(i))
-                    ExportHelpers.SetCellValueSafe(AppContext.ChartFormFactory.GetMainForm().GetActiveSheet(), n, myStackObj.FirstResultColIndex + 1 + i - 1, myResultCell)
+                    myResultCell = ExportHelpers.GetCellValue(AppContext.ChartFormFactory.GetMainForm().DataSheet, x, myStackObj.LabelColumns(i))
+                    ExportHelpers.SetCellValueSafe(AppContext.ChartFormFactory.GetMainForm().DataSheet, n, myStackObj.FirstResultColIndex + 1 + i - 1, myResultCell)
                 Next i
                 If myStackObj.StoreColNamesAsLabels Then
-                    ExportHelpers.SetCellValueSafe(AppContext.ChartFormFactory.GetMainForm().GetActiveSheet(), n, myStackObj.FirstResultColIndex + myStackObj.ReplicateColumn - 1, ReportSettings.ColumnNames(myStackObj.StackingColumns(k)))
+                    ExportHelpers.SetCellValueSafe(AppContext.ChartFormFactory.GetMainForm().DataSheet, n, myStackObj.FirstResultColIndex + myStackObj.ReplicateColumn - 1, ReportSettings.ColumnNames(myStackObj.StackingColumns(k)))
                 End If
             ' Any other LabelOrderType writes nothing for the row.
             Case Else

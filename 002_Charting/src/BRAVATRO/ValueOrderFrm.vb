@@ -186,7 +186,7 @@ Public NotInheritable Class ValueOrderFrm
         Dim Wasted As Integer
         Dim Result As Object
 
-        FrameNavigator.InitArray()
+        FrameNavigator.HourglassOn()
 
         With ListBox_ValueOrder
 
@@ -289,7 +289,7 @@ Public NotInheritable Class ValueOrderFrm
 
             ReDim PropertiesLostBecauseOfWidth(0), InsertData(0), Variables(0), Condition(0)
         End With
-        FrameNavigator.ClearArray()
+        FrameNavigator.HourglassOff()
 
     End Sub
 

@@ -892,11 +892,11 @@ LZ:
    End Function
 
    ''' <summary>Shows the wait cursor while a procedure window is made.</summary>
-   Private Sub HourglassOn()
+   Public Sub HourglassOn()
       Cursor.Current = Cursors.WaitCursor
    End Sub
 
-   Private Sub HourglassOff()
+   Public Sub HourglassOff()
       Cursor.Current = Cursors.Default
    End Sub
 

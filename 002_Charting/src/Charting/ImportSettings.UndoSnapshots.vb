@@ -11,14 +11,31 @@ Partial Module ImportSettings
         Public Columns() As Integer
     End Structure
 
-    ''' <summary>A block of columns written from row 1, with its name (first) and format (last) header rows.</summary>
+    ''' <summary>
+    ''' One stacking of columns (the stack-data window), kept for its undo: the result block is
+    ''' ReplicateColumn columns wide from FirstResultColIndex and TotalNumColumns rows deep; the old
+    ''' data of those columns reached MaxNumStackBlankCells rows. RenameStackedColumns and WriteNotes
+    ''' say whether the block's name and note header rows change too.
+    ''' </summary>
     Structure HeaderBlockSnapshot
-        Public FirstColumn As Integer
-        Public ColumnCount As Integer
-        Public RowCount As Integer
-        Public OriginalRowCount As Integer
-        Public HasFirstHeaderRow As Boolean
-        Public HasLastHeaderRow As Boolean
+        Public StackType As StackRows
+        Public TotalNumStackColumns As Integer
+        Public StackingColumns() As Integer
+        Public MaxRowCount As Integer
+        Public RemoveMissingVals As Boolean
+        Public TotalNumLabelColumns As Integer
+        Public LabelColumns() As Integer
+        Public StoreColNamesAsLabels As Boolean
+        Public LabelOrderType As LabelDeterminesOrder
+        Public NumberOfReplicates As Integer
+        Public WriteNotes As Boolean
+        Public RenameStackedColumns As Boolean
+        Public ReplicateColumn As Integer
+        Public FirstResultColIndex As Integer
+        Public LowestColAfterStack As Integer
+        Public TotalNumColumns As Integer
+        Public MaxNumStackBlankCells As Integer
+        Public NumStackBlankCells As Integer
     End Structure
 
     ''' <summary>A pasted block of columns, with whether names and formats were pasted too.</summary>

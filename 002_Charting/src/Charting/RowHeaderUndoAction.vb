@@ -19,18 +19,27 @@ Friend NotInheritable Class RowHeaderUndoAction
     Private snapshot As ImportSettings.HeaderBlockSnapshot
     Private alreadySaved As Boolean = False
 
+    Friend Sub New(ByVal stack As ImportSettings.HeaderBlockSnapshot)
+        snapshot = stack
+    End Sub
+
+    ''' <summary>Writes the stacked block (the stack-data window's FillSpreadRows).</summary>
+    Public Overrides Sub PerformAction(ByVal sender As Object)
+        AppContext.ChartFormFactory.GetSpreadStackForm().FillSpreadRows(snapshot)
+    End Sub
+
     Protected Overrides Function SaveUndoState() As Boolean
         If alreadySaved Then Return True
 
-        AppContext.ChartFormFactory.ActiveForm().EnsureRowCount(snapshot.RowCount, 1000)
+        AppContext.ChartFormFactory.ActiveForm().EnsureRowCount(snapshot.TotalNumColumns, 1000)
         ' This is the last 1-based column of the block: FirstColumn 3 with ColumnCount 4 gives
         ' column 6.
-        AppContext.ChartFormFactory.ActiveForm().EnsureColumnCount(snapshot.FirstColumn + snapshot.ColumnCount - 1, 10)
+        AppContext.ChartFormFactory.ActiveForm().EnsureColumnCount(snapshot.FirstResultColIndex + snapshot.ReplicateColumn - 1, 10)
 
         If newRange Is Nothing Then
             ' This is the block after the change, starting at row 0. Only its size is used later,
             ' to clear and commit.
-            newRange = New CellRange(0, snapshot.FirstColumn - 1, snapshot.RowCount, snapshot.ColumnCount)
+            newRange = New CellRange(0, snapshot.FirstResultColIndex - 1, snapshot.TotalNumColumns, snapshot.ReplicateColumn)
             If newRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().DataSheet, False) = False Then
                 Return False
             End If
@@ -40,7 +49,9 @@ Friend NotInheritable Class RowHeaderUndoAction
         If oldRange Is Nothing Then
             ' This is the block before the change. Its OriginalRowCount rows are what Undo writes
             ' back.
-            oldRange = New CellRange(0, snapshot.FirstColumn - 1, snapshot.OriginalRowCount, snapshot.ColumnCount)
+            ' It covers the rows the new block writes too, so an empty old block is not a range
+            ' of no rows.
+            oldRange = New CellRange(0, snapshot.FirstResultColIndex - 1, MathHelper.Max(snapshot.MaxNumStackBlankCells, snapshot.TotalNumColumns), snapshot.ReplicateColumn)
 
         End If
         If Not oldRange Is Nothing Then
@@ -56,9 +67,9 @@ Friend NotInheritable Class RowHeaderUndoAction
 
         ' Header and label ranges are built only when their flag is set. Undo reads the same flags
         ' before using them, so the flags must not change between save and undo.
-        If snapshot.HasFirstHeaderRow Then
+        If snapshot.RenameStackedColumns Then
             If headerRange Is Nothing Then
-                headerRange = New CellRange(0, snapshot.FirstColumn - 1, 1, snapshot.ColumnCount)
+                headerRange = New CellRange(0, snapshot.FirstResultColIndex - 1, 1, snapshot.ReplicateColumn)
             End If
             If Not headerRange Is Nothing Then
                 If headerRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, False) Then
@@ -72,9 +83,9 @@ Friend NotInheritable Class RowHeaderUndoAction
             End If
         End If
 
-        If snapshot.HasLastHeaderRow Then
+        If snapshot.WriteNotes Then
             If labelRange Is Nothing Then
-                labelRange = New CellRange(7, snapshot.FirstColumn - 1, 1, snapshot.ColumnCount)
+                labelRange = New CellRange(7, snapshot.FirstResultColIndex - 1, 1, snapshot.ReplicateColumn)
             End If
             If Not labelRange Is Nothing Then
                 If labelRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, False) Then
@@ -102,13 +113,13 @@ Friend NotInheritable Class RowHeaderUndoAction
         With oldRange
             If .RowCount > 0 And .ColumnCount > 0 Then AppContext.ChartFormFactory.ActiveForm().DataSheet.Models.Selection.AddSelection(.Row, .Column, .RowCount, .ColumnCount)
         End With
-        If snapshot.HasFirstHeaderRow Then
+        If snapshot.RenameStackedColumns Then
             With headerRange
                 If .RowCount > 0 And .ColumnCount > 0 Then AppContext.ChartFormFactory.ActiveForm().VarInfoSheet.Models.Selection.AddSelection(.Row, .Column, .RowCount, .ColumnCount)
             End With
         End If
 
-        If snapshot.HasLastHeaderRow Then
+        If snapshot.WriteNotes Then
             With labelRange
                 If .RowCount > 0 And .ColumnCount > 0 Then AppContext.ChartFormFactory.ActiveForm().VarInfoSheet.Models.Selection.AddSelection(.Row, .Column, .RowCount, .ColumnCount)
             End With
@@ -118,7 +129,7 @@ Friend NotInheritable Class RowHeaderUndoAction
         ' This clears whatever either state covered, so rows of a longer new block don't survive.
         ' With old 5 rows and new 8, it clears 8, refills 5 and leaves rows 6 to 8 empty.
         Dim clearRowCount As Integer = MathHelper.Max(newRange.RowCount, oldRange.RowCount)
-        AppContext.ChartFormFactory.ActiveForm().DataSheet.ClearRange(0, snapshot.FirstColumn - 1, clearRowCount, snapshot.ColumnCount, True)
+        AppContext.ChartFormFactory.ActiveForm().DataSheet.ClearRange(0, snapshot.FirstResultColIndex - 1, clearRowCount, snapshot.ReplicateColumn, True)
 
         If Not oldRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().DataSheet, False) Then Return False
         If dataText <> "" Then
@@ -130,14 +141,14 @@ Friend NotInheritable Class RowHeaderUndoAction
             ' rows are committed too. This runs before the header rows are restored.
             ConditionChecker.TryCommitRow(.Row + 1, .Row + clearRowCount, .Column + 1, .Column + .ColumnCount, False, True)
         End With
-        If snapshot.HasFirstHeaderRow Then
+        If snapshot.RenameStackedColumns Then
             If Not headerRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, False) Then Return False
             If headerText <> "" Then
                 SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, headerRange, headerText, True)
             End If
         End If
 
-        If snapshot.HasLastHeaderRow Then
+        If snapshot.WriteNotes Then
             If Not labelRange.IsValidRange(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, False) Then Return False
             If labelText <> "" Then
                 SheetExportHelpers.ImportRangeFromCsv(AppContext.ChartFormFactory.ActiveForm().VarInfoSheet, labelRange, labelText, True)
