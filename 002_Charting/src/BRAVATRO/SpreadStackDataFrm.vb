@@ -116,6 +116,11 @@ Public NotInheritable Class SpreadStackDataFrm
 #End Region
 
 #Region " Process the Form "
+    ' The window is shown modeless, where the Cancel result of its Close button closes nothing.
+    Private Sub Btn_Close_Click() Handles Btn_Close.Click
+        Me.Close()
+    End Sub
+
     Private Sub Btn_Apply_Click() Handles Btn_Apply.Click
         Dim myStackObj As New ImportSettings.HeaderBlockSnapshot
         Dim myErrMsg As String
