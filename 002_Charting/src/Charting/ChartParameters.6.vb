@@ -26,7 +26,7 @@ Namespace Charting
         ' zone lines starting at LineLabelKind.First, and specs (9).
         ReDim AllLines(9)
         For LineCount = 0 To 9
-          AllLines(LineCount).SetNullFlag(1)
+          AllLines(LineCount).Reset(1)
         Next
 
         ' FontStyle is a class field used as the subgroup counter. After the loop it is left at
@@ -156,7 +156,7 @@ Namespace Charting
       Try
         ReDim AllLines(9)
         For LineCount = 0 To 9
-          AllLines(LineCount).SetNullFlag(1)
+          AllLines(LineCount).Reset(1)
         Next
         ' i2 is the first subgroup plotted, and i1 is handed on to EditQCPlot. When MaxCount is 1
         ' or less, plotting starts at subgroup 2, except for method 1 not starting at row 1 or
@@ -198,10 +198,10 @@ Namespace Charting
             End If
           Else
             If _chartParams.PrimaryFlag = 0 Then
-              AxisLayoutModule.AddLimitLine(FontStyle, XbarCharts(FontStyle).SD, -1.7E+308, -1.7E+308, True, AllLines(1).Groups(1), XbarCharts(FontStyle).Rruns, GroupNames(FontStyle), VariableNames(FontStyle))
+              AxisLayoutModule.AddLimitLine(FontStyle, XbarCharts(FontStyle).StandardDeviation, -1.7E+308, -1.7E+308, True, AllLines(1).Groups(1), XbarCharts(FontStyle).Rruns, GroupNames(FontStyle), VariableNames(FontStyle))
             Else
-              AxisLayoutModule.AddLimitLine(FontStyle, XbarCharts(FontStyle).SD, -1.7E+308, -1.7E+308, XbarCharts(FontStyle).SD > _
-               XbarCharts(FontStyle).Rprilimits.Upper Or XbarCharts(FontStyle).SD < XbarCharts(FontStyle).Rprilimits.Lower, AllLines(1).Groups(1), XbarCharts(FontStyle).Rruns, GroupNames(FontStyle), VariableNames(FontStyle))
+              AxisLayoutModule.AddLimitLine(FontStyle, XbarCharts(FontStyle).StandardDeviation, -1.7E+308, -1.7E+308, XbarCharts(FontStyle).StandardDeviation > _
+               XbarCharts(FontStyle).Rprilimits.Upper Or XbarCharts(FontStyle).StandardDeviation < XbarCharts(FontStyle).Rprilimits.Lower, AllLines(1).Groups(1), XbarCharts(FontStyle).Rruns, GroupNames(FontStyle), VariableNames(FontStyle))
             End If
           End If
           If _chartParams.PrimaryFlag Then

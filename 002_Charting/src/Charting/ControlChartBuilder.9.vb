@@ -23,7 +23,7 @@ Namespace Charting
                 Dim PLines(9) As AxisLayoutModule.QCPlotLineDataType
 
                 For I As Integer = 0 To 9
-                    PLines(I).SetPenWidth(1)
+                    PLines(I).Reset(1)
                 Next I
 
                 ' Each chart passes its own pair of these values to EditQCPlot.
@@ -85,7 +85,7 @@ Namespace Charting
                 Dim PLines(9) As AxisLayoutModule.QCPlotLineDataType
 
                 For I As Integer = 0 To 9
-                    PLines(I).SetPenWidth(1)
+                    PLines(I).Reset(1)
                 Next I
 
                 obsunder = 80
@@ -105,9 +105,9 @@ Namespace Charting
                         End If
                     Else
                         If (_parameters.PrimaryFlag = 0) Then
-                            Call AxisLayoutModule.AddLimitLine(_pointIndex, _points(_pointIndex).SD, -1.7E+308, -1.7E+308, True, PLines(1).Groups(1), _points(_pointIndex).Rruns, AxisLabels(_pointIndex), SeriesNames(_pointIndex))
+                            Call AxisLayoutModule.AddLimitLine(_pointIndex, _points(_pointIndex).StandardDeviation, -1.7E+308, -1.7E+308, True, PLines(1).Groups(1), _points(_pointIndex).Rruns, AxisLabels(_pointIndex), SeriesNames(_pointIndex))
                         Else
-                            Call AxisLayoutModule.AddLimitLine(_pointIndex, _points(_pointIndex).SD, -1.7E+308, -1.7E+308, _points(_pointIndex).SD > _points(_pointIndex).Rprilimits.Upper Or _points(_pointIndex).SD < _points(_pointIndex).Rprilimits.Lower, PLines(1).Groups(1), _points(_pointIndex).Rruns, AxisLabels(_pointIndex), SeriesNames(_pointIndex))
+                            Call AxisLayoutModule.AddLimitLine(_pointIndex, _points(_pointIndex).StandardDeviation, -1.7E+308, -1.7E+308, _points(_pointIndex).StandardDeviation > _points(_pointIndex).Rprilimits.Upper Or _points(_pointIndex).StandardDeviation < _points(_pointIndex).Rprilimits.Lower, PLines(1).Groups(1), _points(_pointIndex).Rruns, AxisLabels(_pointIndex), SeriesNames(_pointIndex))
                         End If
                     End If
                     If (_parameters.PrimaryFlag <> 0) Then
@@ -212,7 +212,7 @@ Namespace Charting
                 Dim PLines(9) As AxisLayoutModule.QCPlotLineDataType
 
                 For I As Integer = 0 To 9
-                    PLines(I).SetPenWidth(1)
+                    PLines(I).Reset(1)
                 Next I
 
                 obsunder = 84

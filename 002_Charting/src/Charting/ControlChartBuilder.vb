@@ -360,11 +360,26 @@ Namespace Charting
         ItemRecords = Records
         _panel = Frm
         SetReportHeader()
-        RenderReport()
         BuildChartData()
-        RunAnalysis()
-        RenderCharts()
         UpdateXbarValues()
+        RunAnalysis()
+        RenderReport()
+        RenderCharts()
+    End Sub
+    ''' <summary>How the calculation rows were chosen (CalcRows.Method): 0 all (as charted), 1 a row
+    ''' range, 2 all, 3 the last N, 4 a list, 5 segments; the last two use the first and last point's rows.</summary>
+    Private Enum CalcRowsType
+        AllAsChart = 0
+        Row = 1
+        FirstAsChart = 2
+        N = 3
+        AllAsDisplay = 4
+        FirstAsDisplay = 5
+    End Enum
+
+    ''' <summary>The exceptions section of the current segment (ControlChartHelpers.WriteRunExceptions).</summary>
+    Private Sub BuildToleranceReport()
+        ControlChartHelpers.WriteRunExceptions(Phase, _parameters, _points, RowIndices, ColumnIndices, AxisLabels, _messages, _rulers, SectionCount, SectionList, SampleSize, Header, _panel)
     End Sub
 	End Class
 

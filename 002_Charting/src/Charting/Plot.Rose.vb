@@ -13,7 +13,7 @@ Partial Module ChartStructures
 			
 			' Everything below indexes Axis(0) through Axis(3), so after this call Axis must hold
 			' at least four elements.
-			ChartHelpers.AxesDefaults(3, Axis)
+			ChartHelpers.InitializeAxes(3, Axis)
 
 			' ReDim with an upper bound of 1 gives two elements. Index 0 is set up below as a
 			' vertical grid line and index 1 as a horizontal one.
@@ -24,7 +24,7 @@ Partial Module ChartStructures
 			' and Meta. Moving them later could overwrite those settings.
 			Legend.Reset()
 			Labs.Reset()
-			PlotData.Reset()
+			PlotData.Initialize()
 			Meta.Reset()
 			
 			DataType = 0
