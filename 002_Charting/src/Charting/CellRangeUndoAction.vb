@@ -57,6 +57,11 @@ Namespace Charting
 
         End Sub
 
+        ''' <summary>Writes the field of the variable information into the variable's column.</summary>
+        Public Overrides Sub PerformAction(ByVal sender As Object)
+            ExportHelpers.WriteVariableField(Me.vType, Me.varIndex, Me.varType)
+        End Sub
+
         Protected Overrides Function SaveUndoState() As Boolean
             ' With handleInsert set, nothing is saved and the step still returns True. A Nothing
             ' range is skipped, so a field with no case above saves nothing.
