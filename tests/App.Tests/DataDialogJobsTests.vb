@@ -1,0 +1,66 @@
+Imports System.Linq
+Imports Charting
+
+' The data window's dialogs, each through its own methods on the main window's sheets.
+Public Class DataDialogJobsTests
+    Private Shared Sub Press(ByVal dialog As Object, ByVal handler As String, ParamArray args() As Object)
+        dialog.GetType().GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dialog, If(args.Length = 0, Nothing, args))
+    End Sub
+
+    <Fact>
+    Public Sub ReplaceChangesTheActiveMatchAndMovesToTheNext()
+        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
+        Dim sheet = grid.DataSheet
+        ExportHelpers.SetCellValueSafe(sheet, 1, 1, "red")
+        ExportHelpers.SetCellValueSafe(sheet, 2, 1, "blue")
+        ExportHelpers.SetCellValueSafe(sheet, 3, 1, "Red sky")
+        sheet.SetActiveCell(0, 0)
+        grid.Preferences.FindWhat = "red"
+        grid.Preferences.ReplaceWith = "green"
+        grid.Preferences.MatchCase = Windows.Forms.CheckState.Unchecked
+        grid.Preferences.MatchEntireCell = Windows.Forms.CheckState.Unchecked
+        AppContext.ChartFormFactory.GetVarInfoEditForm().FindReplace(1)
+        Assert.Equal("green", CStr(ExportHelpers.GetCellValue(sheet, 1, 1)))
+        ' Without Match Case the next match is "Red sky", three rows down; it is found, not changed.
+        Assert.Equal("Red sky", CStr(ExportHelpers.GetCellValue(sheet, 3, 1)))
+        Assert.Equal(2, sheet.ActiveRowIndex)
+    End Sub
+
+    <Fact>
+    Public Sub StackingTwoColumnsByColumnsWritesOneBelowTheOtherAndUndoes()
+        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
+        Dim sheet = grid.DataSheet
+        ReportSettings.SortColumnIndex = sheet.ColumnCount
+        ReportSettings.SessionFolder = IO.Path.GetTempPath()
+        ExportHelpers.SetCellValueSafe(sheet, 1, 6, 1.0) : ExportHelpers.SetCellValueSafe(sheet, 2, 6, 2.0)
+        ExportHelpers.SetCellValueSafe(sheet, 1, 7, 3.0) : ExportHelpers.SetCellValueSafe(sheet, 2, 7, 4.0)
+        Dim dialog As BRAVATRO.SpreadStackDataFrm = AppContext.ChartFormFactory.GetSpreadStackForm()
+        dialog.RB_StackCol.Checked = True
+        dialog.TextBox_StackColumns.Text = "6 7"
+        dialog.TextBox_LabelColumns.Text = ""
+        dialog.CheckBox_StoreColNamesAsLabels.Checked = False
+        dialog.TextBox_FirstResultVar.Text = "9"
+        dialog.ComboBox_LabelOrderType.SelectedIndex = 1
+        dialog.SpinBox_NumReplicates.Value = 1
+        Press(dialog, "Btn_Apply_Click")
+        Assert.Equal(New Object() {1.0, 2.0, 3.0, 4.0}, Enumerable.Range(1, 4).Select(Function(r) ExportHelpers.GetCellValue(sheet, r, 9)).ToArray())
+        grid.FpSpread1.UndoManager.Undo()
+        Assert.Null(ExportHelpers.GetCellValue(sheet, 1, 9))
+    End Sub
+
+    <Fact>
+    Public Sub ValueLabelsTypedOnTheDialogGridGoToTheActiveColumn()
+        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
+        ReportSettings.SessionFolder = IO.Path.GetTempPath()
+        ReDim ReportSettings.ReportLayout.Name(10)
+        grid.DataSheet.SetActiveCell(0, 2)
+        Dim dialog As New BRAVATRO.ValueLabelFrm()
+        ExportHelpers.SetCellValueSafe(dialog.SpreadSheet, 1, 1, "1") : ExportHelpers.SetCellValueSafe(dialog.SpreadSheet, 1, 2, "Low")
+        ExportHelpers.SetCellValueSafe(dialog.SpreadSheet, 2, 1, "2") : ExportHelpers.SetCellValueSafe(dialog.SpreadSheet, 2, 2, "High")
+        Press(dialog, "OnOkClick", Nothing, EventArgs.Empty)
+        Dim info As ImportSettings.VarInfoType
+        ExportHelpers.ReadVarInfoField(ImportSettings.VariableField.All, 3, info)
+        Dim pair As String = StringTable2.GetText(180058)
+        Assert.Equal("1" & pair & "Low" & ValueModule.DefaultCode & "2" & pair & "High", info.ValueLabel)
+    End Sub
+End Class
