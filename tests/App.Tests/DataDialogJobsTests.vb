@@ -15,11 +15,14 @@ Public Class DataDialogJobsTests
         ExportHelpers.SetCellValueSafe(sheet, 2, 1, "blue")
         ExportHelpers.SetCellValueSafe(sheet, 3, 1, "Red sky")
         sheet.SetActiveCell(0, 0)
-        grid.Preferences.FindWhat = "red"
-        grid.Preferences.ReplaceWith = "green"
-        grid.Preferences.MatchCase = Windows.Forms.CheckState.Unchecked
-        grid.Preferences.MatchEntireCell = Windows.Forms.CheckState.Unchecked
-        AppContext.ChartFormFactory.GetVarInfoEditForm().FindReplace(1)
+        Dim dialog As BRAVATRO.SpreadFindReplaceFrm = AppContext.ChartFormFactory.GetVarInfoEditForm()
+        dialog.Show()
+        dialog.ParmComboBox.Text = "red"
+        dialog.ComboBox_Replace.Text = "green"
+        dialog.ChkBox_MatchCase.Checked = False
+        dialog.ChkBox_MatchContents.Checked = False
+        dialog.FindReplace(1)
+        dialog.Close()
         Assert.Equal("green", CStr(ExportHelpers.GetCellValue(sheet, 1, 1)))
         ' Without Match Case the next match is "Red sky", three rows down; it is found, not changed.
         Assert.Equal("Red sky", CStr(ExportHelpers.GetCellValue(sheet, 3, 1)))
