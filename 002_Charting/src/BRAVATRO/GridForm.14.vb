@@ -315,7 +315,7 @@ Namespace BRAVATRO
                 End If
             Loop
         End Sub
-        Private Sub UpdateZoomText(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles TrackBarZoomSlider.Scroll
+        Private Sub UpdateZoomText(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles TrackBarZoomSlider.ValueChanged
             Dim MyTest As Integer
 
             ' The slider runs on two scales that meet at 1000. Values 400 to 1000 give 40% to 100%
