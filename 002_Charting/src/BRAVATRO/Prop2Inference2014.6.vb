@@ -53,14 +53,15 @@ Partial Public NotInheritable Class Prop2Inference2014
                 _options.Y1 = _options.Y1 + _options.ZeroAdd
         End Select
 
-        _options.Table.X1 = _options.X1
-        _options.Table.Y2 = _options.Y2
-        _options.Table.X2 = _options.X2
-        _options.Table.Y1 = _options.Y1
+        ' The table record's cells: group 1 is X1, Y2 (Measure21, Measure22), group 2 X2, Y1.
+        _options.Table.Measure21 = _options.X1
+        _options.Table.Measure22 = _options.Y2
+        _options.Table.Measure23 = _options.X2
+        _options.Table.Measure24 = _options.Y1
         ' These three receive the unadjusted InputValues, not the zero-adjusted Table counts.
-        _options.Pconf.T = _options.InputValues
-        _options.Pval.T = _options.InputValues
-        _options.Ptest.T = _options.InputValues
+        _options.Pconf.T = TableOfCounts(_options.InputValues)
+        _options.Pval.T = TableOfCounts(_options.InputValues)
+        _options.Ptest.T = TableOfCounts(_options.InputValues)
 
         ' This checks the counts after the zero-cell adjustment.
         If _options.X1 < 0 Or _options.X2 < 0 Or _options.Y2 < 0 Or _options.Y1 < 0 Then
@@ -78,15 +79,15 @@ Partial Public NotInheritable Class Prop2Inference2014
         End If
 
         ' Cell 5 holds a confidence percentage, so 95 gives Alpha 0.05.
-        _options.Table.Alpha = 1 - MathHelper.ReadDouble(_cellRows(5).Values(0)) / 100
+        _options.Alpha = 1 - MathHelper.ReadDouble(_cellRows(5).Values(0)) / 100
 
         ' The bootstrap stores the confidence level itself, so 95 gives 0.95.
-        _bootOptions.Alpha(1) = 1 - _options.Table.Alpha
+        _bootOptions.Alpha(1) = 1 - _options.Alpha
 
         'Calculate other statistics
-        _options.Ptest.Alpha = _options.Table.Alpha
-        _options.Pval.Alpha = _options.Table.Alpha
-        _options.Pconf.Alpha = _options.Table.Alpha
+        _options.Ptest.Alpha = _options.Alpha
+        _options.Pval.Alpha = _options.Alpha
+        _options.Pconf.Alpha = _options.Alpha
         ' Assigning Ptest overwrites every field of Pcon, including Active, so Active is saved
         ' here and restored afterwards.
         Dim tempActive As Double = _options.Pcon.Active
@@ -97,7 +98,7 @@ Partial Public NotInheritable Class Prop2Inference2014
         _options.ES = MathHelper.ReadDouble(_cellRows(6).Values(0))
         ' Alpha and ES must both lie strictly between 0 and 1. The check runs before ES is
         ' formatted.
-        If _options.Table.Alpha <= 0.0# Or _options.Table.Alpha >= 1.0# Or _options.ES <= 0.0# Or _options.ES >= 1.0# Then
+        If _options.Alpha <= 0.0# Or _options.Alpha >= 1.0# Or _options.ES <= 0.0# Or _options.ES >= 1.0# Then
             _crossTab.FormError = StringTable2.GetText(894799)
             _crossTab.ErrorFlag = 1
             Exit Sub
@@ -157,16 +158,16 @@ Partial Public NotInheritable Class Prop2Inference2014
 
         _options.Calculated = 1
         ReportWriter3.ComputeTableStatistics(_options)
-        ScoreEvaluator.EvaluateScores(_options, _panel)
-        _options.Table.Calculated = 1
+        HypothesisTests.FillHypothesisResults(_options, _panel)
+        _options.Table.Measure01 = 1
 
         ' The flags are combined with bitwise Or, so any nonzero flag runs the test.
         If (_options.CalcTest1 Or _options.CalcTest2 Or _options.CalcTest3) <> 0 Then
-            AgreementStatistics.ComputeTwoByTwoTest(_options.Table)
+            AgreementStatistics.ComputeTwoByTwoTest(TwoByTwoTable())
         End If
 
         If (_options.Calc2Phat Or _options.Calc1Phat) <> 0 Then
-            ReportWriter3.ComputeAllEstimates(_options.Table)
+            ReportWriter3.ComputeAllEstimates(TwoByTwoTable())
         End If
 
         ' Each interval runs only when both its Active flag and its Calc flag are nonzero.
