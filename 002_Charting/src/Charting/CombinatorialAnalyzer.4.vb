@@ -29,7 +29,7 @@ Namespace Charting
                 Combined = Chr(ColumnIndex + 48) & _messages(52)
                 If (ColumnIndex = 0) Then
                     Combined = StringTable2.GetText(50052)
-                    CalculateBase()
+                    PrepareBaseModel()
                     If Len(_errorMessage) > 0 Then Exit Sub
                     BuildLevelTable()
                 Else

@@ -284,7 +284,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
             _moments(_groupIndex) = mnv(Index)
             _cellValues(Index) = mnv(Index)
             _baseValues2(Index) = mv(Index)
-            Recompute()
+            AdvanceCell()
 
         Next Index
 
