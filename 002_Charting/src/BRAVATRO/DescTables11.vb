@@ -73,7 +73,7 @@ Partial Public NotInheritable Class DescTables11
 
     ''' <summary>
     ''' Builds a groups-by-factors table for one variable group. Rows are the groups with negative
-    ''' GroupStatus, taken in GroupOrder; columns are the nFactors factors. Each split table is
+    ''' IncludeStats, taken in GroupOrder; columns are the nFactors factors. Each split table is
     ''' printed and then followed by its column plots and duplicate plots.
     ''' </summary>
     Private Sub BoxPlotOneFactor(ByVal group_No As Integer, ByRef o As Charting.ResultTypes.ReportOptions)
@@ -91,7 +91,7 @@ Partial Public NotInheritable Class DescTables11
             factorcode = ptt.GroupOrder(d)
             ' Rows are counted with the same filter and order as in the cell fill below, which
             ' keeps row labels and cell rows aligned. Changing one requires changing the other.
-            If ptt.GroupStatus(factorcode) < 0 Then
+            If ptt.IncludeStats(factorcode) < 0 Then
                 cnt = cnt + 1
                 bm.RowLabels(cnt) = ptt.GroupNames(factorcode)
             End If
@@ -107,11 +107,11 @@ Partial Public NotInheritable Class DescTables11
         ' When GroupCount is zero or no row belongs to group_No, no statistics are computed, and
         ' the table is still split and printed with only its labels.
         If ptt.GroupCount > 0 Then
-            ' pVars is rebuilt on every call; ptt.Ngs counts the matching rows and is the used
+            ' pVars is rebuilt on every call; ptt.NumRows counts the matching rows and is the used
             ' length of pVars.
             ReDim pVars(NRows)
             Charting.RecordHelper.InitRecords(NRows, pVars)
-            ptt.Ngs = 0
+            ptt.NumRows = 0
             For g = FirstRow To LastRow 'Identify the data for 1 variable group at a time
                 ' Every 1000 rows, the application is ticked and a progress note with the row
                 ' number is appended.
@@ -120,29 +120,29 @@ Partial Public NotInheritable Class DescTables11
                     Charting.RichTextHelper.AppendNote(panel.RichTextBox_Notes, Charting.StringTable2.GetText(268331) + CStr(g))
                 End If
                 If vargrp(g) = group_No Then
-                    ptt.Ngs = ptt.Ngs + 1
-                    pVars(ptt.Ngs).RowNo = g
-                    pVars(ptt.Ngs).box(0) = 1
+                    ptt.NumRows = ptt.NumRows + 1
+                    pVars(ptt.NumRows).obsIndex = g
+                    pVars(ptt.NumRows).Values(0) = 1
                 End If
             Next
 
             ' Compute box plot factor summaries if factors are present
-            If ptt.Ngs > 0 Then
-                ptt.pdown = 0
+            If ptt.NumRows > 0 Then
+                ptt.NumGroups = 0
                 Dim spno As Integer
                 For spno = 1 To nFactors
                     ' These are reset before every factor rather than once, so no factor starts
                     ' from values left by the previous one.
-                    ptt.maxGroupCount = 1
-                    ptt.nsk = 0
+                    ptt.IncludeAll = 1
+                    ptt.BreakValue = 0
                     Charting.TableLayout.ComputeStatistics(pVars, spfctr(spno), brk(1).Freq, ptt, panel)
                     cnt = 0
                     Dim x As Integer
                     For x = 1 To NGroups
                         factorcode = ptt.GroupOrder(x)
-                        If ptt.GroupStatus(factorcode) < 0 Then
+                        If ptt.IncludeStats(factorcode) < 0 Then
                             cnt = cnt + 1
-                            bm.Cells(cnt, spno) = Charting.TableLayout.GetStatisticValue(factorcode, ptt.Statistics, BoxColName(factorcode))
+                            bm.Cells(cnt, spno) = Charting.TableLayout.GetStatisticValue(factorcode, ptt.Cell, BoxColName(factorcode))
                         End If
                     Next
                 Next

@@ -97,20 +97,20 @@ Namespace BRAVATRO
 
 
             ' Sized for every panel row, with one column per group factor and no layers.
-            table.Allocate(DataPanel.NumRows, NumGroupFactors, 0)
+            table.Allocate(DataPanel.GroupCount, NumGroupFactors, 0)
             table.Title = ""
             table.Subtitle = StringTable2.GetText(402948)
             table.XLabel = StringTable2.GetText(403011)
 
-            ReDim RowVariableNames(DataPanel.NumRows)
-            ReDim RowNicknames(DataPanel.NumRows)
+            ReDim RowVariableNames(DataPanel.GroupCount)
+            ReDim RowNicknames(DataPanel.GroupCount)
 
             count = 0
             For n1 = 1 To NumResponseRows
-                row = DataPanel.RowIndex(n1)
-                ' Only response rows with a negative RowFlags entry become table rows. count
-                ' numbers them from 1, so fewer rows than DataPanel.NumRows may be filled.
-                If DataPanel.RowFlags(row) < 0 Then
+                row = DataPanel.GroupOrder(n1)
+                ' Only response rows with a negative IncludeStats entry become table rows. count
+                ' numbers them from 1, so fewer rows than DataPanel.GroupCount may be filled.
+                If DataPanel.IncludeStats(row) < 0 Then
                     count += 1
                     If LabelOption = 0 Then
                         'could be Leveled Names or Var Names here
@@ -131,11 +131,11 @@ Namespace BRAVATRO
             Next
 
             ' With no panel rows, nothing is computed and the table keeps only its labels.
-            If DataPanel.NumRows > 0 Then
+            If DataPanel.GroupCount > 0 Then
                 ReDim SelectedRecords(MaxRecords)
-                Call InitCArray(MaxRecords, SelectedRecords)
+                Call RecordHelper.InitRecords(MaxRecords, SelectedRecords)
 
-                DataPanel.NumSelected = 0
+                DataPanel.NumRows = 0
 
                 For row = FirstRow To LastRow
                     ' Every 1000 rows the UI is ticked and the row number is appended to the notes
@@ -148,33 +148,33 @@ Namespace BRAVATRO
                     End If
 
                     ' Only rows whose group is groupIndex are gathered. SelectedRecords is
-                    ' 1-based, and NumSelected is both the count and the last filled slot.
+                    ' 1-based, and NumRows is both the count and the last filled slot.
                     If RowGroups(row) = groupIndex Then
-                        DataPanel.NumSelected += 1
-                        SelectedRecords(DataPanel.NumSelected).RowNumber = row
-                        SelectedRecords(DataPanel.NumSelected).Flags(0) = 1
+                        DataPanel.NumRows += 1
+                        SelectedRecords(DataPanel.NumRows).obsIndex = row
+                        SelectedRecords(DataPanel.NumRows).Values(0) = 1
                     End If
                 Next
                 ' If no record falls in this group, no statistics are computed and the cells stay
                 ' as allocated.
-                If DataPanel.NumSelected > 0 Then
-                    DataPanel.NumCombos = 0
+                If DataPanel.NumRows > 0 Then
+                    DataPanel.NumGroups = 0
                     For n = 1 To NumGroupFactors
                         ' The combo counters are reset before every factor, so each
                         ' ComputeStatistics call starts from the same combo state.
-                        DataPanel.FirstCombo = 1
-                        DataPanel.ComboIndex = 0
+                        DataPanel.IncludeAll = 1
+                        DataPanel.BreakValue = 0
                         Call TableLayout.ComputeStatistics(SelectedRecords, GroupFactors(n), BreakParms(1).Freq, DataPanel, PanelForm)
                         count = 0
-                        ' Rows are walked in the same order and with the same RowFlags test as the
+                        ' Rows are walked in the same order and with the same IncludeStats test as the
                         ' labels above, so count lines each value up with its row label. count
                         ' restarts for every factor column.
                         For o = 1 To NumResponseRows
-                            row = DataPanel.RowIndex(o)
-                            If DataPanel.RowFlags(row) < 0 Then
+                            row = DataPanel.GroupOrder(o)
+                            If DataPanel.IncludeStats(row) < 0 Then
                                 count += 1
                                 table.Cells(count, n) = _
-                                    TableLayout.GetStatisticValue(row, DataPanel.Stats, StatFormats(row))
+                                    TableLayout.GetStatisticValue(row, DataPanel.Cell, StatFormats(row))
                             End If
                         Next o
 

@@ -40,11 +40,12 @@ Partial Module PlotData
     ''' <summary>
     ''' How a table is broken by grouping variables: the number of break and Y variables, the
     ''' largest number of breaks, whether value labels head the columns and the names of the variables.
+    ''' Freq is the frequency (weight) variable the statistics are weighted by (VarNo 0: none).
     ''' </summary>
     <Serializable()> _
     Public Structure BreakParmType
         Implements ICloneable
-        Public Freq As Integer
+        Public Freq As ValueModule.ValueType
         Public MaxBreaks As Integer
         Public NumBreakVars As Integer
         Public NumVars As Integer

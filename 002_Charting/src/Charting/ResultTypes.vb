@@ -62,6 +62,12 @@ Partial Module ResultTypes
         Dim Count As Integer
         Dim Tables() As TableData
 
+        ''' <summary>Count tables, numbered from 1 (slot 0 unused); earlier tables are lost.</summary>
+        Sub Allocate(ByVal Count_ As Integer)
+            Count = Count_
+            ReDim Tables(Count)
+        End Sub
+
         Friend Function Clone() As Object Implements ICloneable.Clone
             Dim ClonedFE As TableCollection
             With ClonedFE
