@@ -33,10 +33,12 @@ Partial Module Context
     ''' <summary>
     ''' One locus of an individual: the allele it holds and whether it is missing. The
     ''' multivariate routines keep one per data row: its database row (obsIndex), its missing
-    ''' count (n_missing_skip_row) and its robust weight.
+    ''' count (n_missing_skip_row) and its robust weight. The group routines keep a row's group in
+    ''' AlleleIndex and the group it is classified into in Which2.
     ''' </summary>
     Public Structure DataRecord
         Public AlleleIndex As Integer
+        Public Which2 As Integer
         Public MissingState As Integer
         Public obsIndex As Integer
         Public n_missing_skip_row As Integer

@@ -34,7 +34,7 @@ Partial Friend NotInheritable Class GridBuilder
                     _numLoci = _numLoci + 1
                     _individuals(_numLoci).ObsIndex = PivotIndex
                     _individuals(_numLoci).MissingState = _missingState
-                    _individuals(_numLoci).GroupIndex = _alleleIndex
+                    _individuals(_numLoci).AlleleIndex = _alleleIndex
                     If _missingState = 0 Then
                         Defaults(_alleleIndex) = Defaults(_alleleIndex) + 1
                         Defaults(0) = Defaults(0) + 1
@@ -92,7 +92,7 @@ Partial Friend NotInheritable Class GridBuilder
                 ExportHelpers.ApplyRowValues(_individuals(_locusIndex).ObsIndex, _targetIndex, _arguments, _varValues, _missingState)
                 For _rowIndex = 1 To _columnTotal
                     _deviations(_rowIndex) = CDbl(_varValues(_factors(_rowIndex).Var.VarNo) - LookupTable(0, _rowIndex))
-                    _groupDeviations(_rowIndex) = CDbl(_varValues(_factors(_rowIndex).Var.VarNo) - LookupTable(_individuals(_locusIndex).GroupIndex, _rowIndex))
+                    _groupDeviations(_rowIndex) = CDbl(_varValues(_factors(_rowIndex).Var.VarNo) - LookupTable(_individuals(_locusIndex).AlleleIndex, _rowIndex))
                 Next _rowIndex
                 For _rowIndex = 1 To _columnTotal
                     _residual = _deviations(_rowIndex)
@@ -105,7 +105,7 @@ Partial Friend NotInheritable Class GridBuilder
                 Next _rowIndex
                 For InnerStep = 1 To _columnTotal
                     _rowAccumulator = _groupDeviations(InnerStep) * _groupDeviations(InnerStep)
-                    LookupB(_individuals(_locusIndex).GroupIndex, InnerStep) = LookupB(_individuals(_locusIndex).GroupIndex, InnerStep) + _rowAccumulator
+                    LookupB(_individuals(_locusIndex).AlleleIndex, InnerStep) = LookupB(_individuals(_locusIndex).AlleleIndex, InnerStep) + _rowAccumulator
                     ' Row 0 gets squared deviations from the grand mean. Group rows get them from
                     ' their own group mean.
                     LookupB(0, InnerStep) = LookupB(0, InnerStep) + _deviations(InnerStep) * _deviations(InnerStep)

@@ -192,10 +192,10 @@ Partial Friend NotInheritable Class GridBuilder
 
             If Layout = 13 Then
                 PrintFlag = 1
-                ' In layout 13 a subject prints only when Which1 differs from Which2 and Which1 is
+                ' In layout 13 a subject prints only when its group (AlleleIndex) differs from Which2 and is
                 ' positive. All other layouts print every subject.
-                If _individuals(_locusIndex).Which1 <> _individuals(_locusIndex).Which2 Then
-                    If _individuals(_locusIndex).Which1 > 0 Then PrintFlag = 0
+                If _individuals(_locusIndex).AlleleIndex <> _individuals(_locusIndex).Which2 Then
+                    If _individuals(_locusIndex).AlleleIndex > 0 Then PrintFlag = 0
                 End If
             Else
                 PrintFlag = 0
@@ -213,7 +213,7 @@ Partial Friend NotInheritable Class GridBuilder
                 If Layout <= 14 Then
                     If ExtraRows > 0 Then Call StartVariables()
                 Else
-                    Call ExportHelpers.ApplyRowValues(_individuals(_locusIndex).ItemIndex, _targetIndex, _arguments, _varValues, _missingState)
+                    Call ExportHelpers.ApplyRowValues(_individuals(_locusIndex).obsIndex, _targetIndex, _arguments, _varValues, _missingState)
                     FormatVariables()
                 End If
 
@@ -221,9 +221,9 @@ Partial Friend NotInheritable Class GridBuilder
                 For _rowIndex = 1 To MaxColumn
                     If RowCounter = 0 Then
                         If _rowIndex = 1 Then
-                            ReportPrinter.BuildSectionText(0, _individuals(_locusIndex).ItemIndex, 0, PageType)
+                            ReportPrinter.BuildSectionText(0, _individuals(_locusIndex).obsIndex, 0, PageType)
                             ' Labels are cut to 9 characters.
-                            ReportPrinter.BuildSectionText(1, Left(ColumnLabels(_individuals(_locusIndex).Which1), 9), 0, PageType)
+                            ReportPrinter.BuildSectionText(1, Left(ColumnLabels(_individuals(_locusIndex).AlleleIndex), 9), 0, PageType)
                             If Layout <= 14 Then
                                 ReportPrinter.BuildSectionText(1, Left(ColumnLabels(_individuals(_locusIndex).Which2), 9), 0, PageType)
                             End If
