@@ -5,6 +5,9 @@ namespace Extreme.Collections
     /// </summary>
     public interface IDataFrame
     {
+        /// <summary>Gets the number of rows.</summary>
+        int RowCount { get; }
+
         /// <summary>Gets the keys of the rows.</summary>
         IIndex RowIndex { get; }
 

@@ -1031,6 +1031,15 @@ namespace Extreme.Mathematics
             return ToDenseMatrix().GetQRDecomposition(true);
         }
 
+        /// <summary>
+        /// The singular value decomposition with the requested factors; with
+        /// <paramref name="overwriteMatrix"/> a dense matrix is factored in place.
+        /// </summary>
+        public SingularValueDecomposition GetSingularValueDecomposition(SingularValueDecompositionFactors requestedFactors, bool overwriteMatrix)
+        {
+            return new SingularValueDecomposition(this, requestedFactors, overwriteMatrix);
+        }
+
         public EigenvalueDecomposition GetEigenvalueDecomposition()
         {
             return GetEigenvalueDecomposition(false);

@@ -59,7 +59,7 @@ namespace Extreme.Statistics
         /// 
         public LinearRegressionModel(VariableCollection data,
             string dependentVariable, params string[] independentVariables)
-            : base(data, dependentVariable, independentVariables, ModelCreationOptions.UseDoubleVariables)
+            : base(data, dependentVariable, independentVariables, 3)
         {
             responseVariable = (NumericalVariable)DependentVariables[0];
         }
@@ -73,7 +73,7 @@ namespace Extreme.Statistics
         /// 
         public LinearRegressionModel(IDataFrame data,
             string dependentVariable, params string[] independentVariables)
-            : base(data, dependentVariable, independentVariables, ModelCreationOptions.UseDoubleVariables)
+            : base(data, dependentVariable, independentVariables, 3)
         {
             this.YF =
                 CW.O(data, dependentVariable, independentVariables, false, null);
@@ -87,11 +87,11 @@ namespace Extreme.Statistics
         /// 
         public LinearRegressionModel(IDataFrame data,
             string formula)
-            : base(data, formula, ModelCreationOptions.UseDoubleVariables)
+            : base(data, formula, 3)
         {
             string dependentName;
             string[] independentNames;
-            UnivariateModel.YF(formula, out dependentName, out independentNames);
+            UnivariateModel.ParseFormula(formula, out dependentName, out independentNames);
             this.YF =
                 CW.O(data, dependentName, independentNames, false, null);
         }
@@ -108,7 +108,7 @@ namespace Extreme.Statistics
         /// <param name="independentVariables">The names of the independent variables.</param>
 		public LinearRegressionModel(DataTable data,
             string dependentVariable, params string[] independentVariables)
-            : base(ModelCreationOptions.UseDoubleVariables)
+            : base(3)
         {
             if (ReferenceEquals(data, null)) throw new ArgumentNullException("data");
 
@@ -127,12 +127,12 @@ namespace Extreme.Statistics
         /// Each column of the matrix contains the values of a single independent variable.</param>
         public LinearRegressionModel(Vector dependentData,
             Matrix independentData)
-            : base(new NumericalVariable("Y", dependentData), new NumericalVariable[0], ModelCreationOptions.UseDoubleVariables)
+            : base(new NumericalVariable("Y", dependentData), new NumericalVariable[0], 3)
         {
             if (ReferenceEquals(dependentData, null)) throw new ArgumentNullException("dependentData");
             if (ReferenceEquals(independentData, null)) throw new ArgumentNullException("independentData");
             responseVariable = (NumericalVariable)DependentVariables[0];
-            if (dependentData.Length != independentData.O) throw new DimensionMismatchException();
+            if (dependentData.Length != independentData.RowCount) throw new DimensionMismatchException();
 
             int index = 1;
             foreach (Vector column in independentData.Columns)
@@ -150,7 +150,7 @@ namespace Extreme.Statistics
         /// <param name="independentVariables">The external factors that we can measure.</param>
         public LinearRegressionModel(NumericalVariable dependentVariable,
             params NumericalVariable[] independentVariables)
-            : base(dependentVariable, independentVariables, ModelCreationOptions.UseDoubleVariables)
+            : base(dependentVariable, independentVariables, 3)
         {
             if (ReferenceEquals(dependentVariable, null)) throw new ArgumentNullException("dependentVariable");
             responseVariable = dependentVariable;
@@ -188,9 +188,9 @@ namespace Extreme.Statistics
             // non-finite.
             double pivotInverse = 1.0 / matrix[pivot, pivot];
 
-            for (int row = 0; row < matrix.O; row++)
+            for (int row = 0; row < matrix.RowCount; row++)
             {
-                for (int column = 0; column < matrix.V; column++)
+                for (int column = 0; column < matrix.ColumnCount; column++)
                 {
                     // Every entry reads only from the matrix and writes only into the result, so
                     // the two buffers must be different objects.
@@ -297,7 +297,7 @@ namespace Extreme.Statistics
             int variableCount = IndependentVariables.Count;
             // A scratch buffer for Sweep, which swaps it with the correlation matrix on every
             // call.
-            DenseMatrix work = Matrix.Create(correlations.O, correlations.ColumnCount);
+            DenseMatrix work = Matrix.Create(correlations.RowCount, correlations.ColumnCount);
 
             VariableStatus[] status = DV.O<VariableStatus>(variableCount, index => VariableStatus.Excluded);
             double[] enterStatistics = new double[variableCount];
@@ -390,7 +390,7 @@ namespace Extreme.Statistics
                                 // is converted to a right tail p-value when that criterion is
                                 // chosen.
                                 double statistic = removeDegreesOfFreedom * Math.Abs(reduction) / unexplained;
-                                if (usePValues) statistic = new FDistribution(1.0, removeDegreesOfFreedom).RightTailProbability(statistic);
+                                if (usePValues) statistic = new FDistribution(1.0, removeDegreesOfFreedom).SurvivorDistributionFunction(statistic);
                                 removeStatistics[i] = statistic;
                                 // With p-values the candidate is kept when the statistic is not
                                 // below the current best, so the largest p-value above the
@@ -410,7 +410,7 @@ namespace Extreme.Statistics
                                 // reaches zero only when the variable alone would explain all the
                                 // rest.
                                 double statistic = enterDegreesOfFreedom * reduction / (unexplained - reduction);
-                                if (usePValues) statistic = new FDistribution(1.0, enterDegreesOfFreedom).RightTailProbability(statistic);
+                                if (usePValues) statistic = new FDistribution(1.0, enterDegreesOfFreedom).SurvivorDistributionFunction(statistic);
                                 enterStatistics[i] = statistic;
                                 if (usePValues ^ statistic > bestEnterStatistic)
                                 {
@@ -729,12 +729,23 @@ namespace Extreme.Statistics
         }
 
         /// <summary>
+        /// Drops the results that are derived on demand from an earlier fit (predicted values,
+        /// sums of squares and correlations), so that they are computed again from this fit.
+        /// </summary>
+        private void dsb()
+        {
+            predictedValues = null;
+            sumOfSquaresMatrix = null;
+            correlationMatrix = null;
+        }
+
+        /// <summary>
         /// Loads the response and features from the data frame and applies the same intercept and
         /// standardization rules as BuildObservations. All cached results are cleared at the end.
         /// </summary>
         private void LoadFromDataFrame()
         {
-            int observationCount = bbi.RowCount;
+            int observationCount = dataFrame.RowCount;
             int variableCount = YF.V;
 
             int parameterCount = variableCount;
@@ -764,7 +775,7 @@ namespace Extreme.Statistics
             Vector<double> responseData = null;
             Matrix<double> featureData = null;
             Vector<double> weightData = null;
-            YF.O(bbi, ref responseData, ref featureData, ref weightData);
+            YF.O(dataFrame, ref responseData, ref featureData, ref weightData);
 
             observations = featureData.AsDoubleMatrix().AsDenseMatrix();
 
@@ -820,7 +831,7 @@ namespace Extreme.Statistics
         {
             // The deviance uses the maximum likelihood variance RSS / n, rebuilt here as s squared
             // * df / n. The constant is 1 + ln(2 pi).
-            if (!Computed) throw Model.YF();
+            if (!Computed) throw CreateNotComputedException();
             int observationCount = ObservationMatrix.RowCount;
             double variance = residualStandardError * residualStandardError * degreesOfFreedom / observationCount;
             return -0.5 * observationCount * (2.8378770664093453 + Math.Log(variance));
@@ -875,7 +886,7 @@ namespace Extreme.Statistics
         {
             get
             {
-                if (!Computed) throw Model.YF();
+                if (!Computed) throw CreateNotComputedException();
                 DenseVector result = Vector.Create(Parameters.Count);
                 for (int i = 0; i < Parameters.Count; i++)
                 {
@@ -893,7 +904,7 @@ namespace Extreme.Statistics
         {
             get
             {
-                if (!Computed) throw Model.YF();
+                if (!Computed) throw CreateNotComputedException();
                 return residuals;
             }
         }
@@ -925,7 +936,7 @@ namespace Extreme.Statistics
         /// <returns>The Breusch-Godfrey test statistic.</returns>
         public SimpleHypothesisTest GetBreuschGodfreyTest(int order)
         {
-            if (!Computed) throw Model.YF();
+            if (!Computed) throw CreateNotComputedException();
             // The order must be at least 1 and less than the residual count.
             ArgumentCheck.AtLeast(order, 1, "order");
             if (order >= Residuals.Length)
@@ -976,9 +987,9 @@ namespace Extreme.Statistics
         {
             get
             {
-                if (!Computed) throw Model.YF();
+                if (!Computed) throw CreateNotComputedException();
                 if (predictedValues == null)
-                    predictedValues = observations * BestFitParameters;
+                    predictedValues = (DenseVector)(observations * BestFitParameters);
                 return predictedValues;
             }
         }
@@ -989,7 +1000,7 @@ namespace Extreme.Statistics
         /// <returns>The leverage of each observation.</returns>
         public DenseVector GetLeverage()
         {
-            if (!Computed) throw Model.YF();
+            if (!Computed) throw CreateNotComputedException();
             // A copy is returned, so callers cannot change the stored leverage.
             return leverage.ToDenseVector();
         }
@@ -999,7 +1010,7 @@ namespace Extreme.Statistics
         /// <returns>The studentized residual of each observation.</returns>
         public DenseVector GetStudentizedResiduals()
         {
-            if (!Computed) throw Model.YF();
+            if (!Computed) throw CreateNotComputedException();
 
             double errorSumOfSquares = AnovaTable.ErrorRow.SumOfSquares;
             double errorDegreesOfFreedom = degreesOfFreedom;
@@ -1020,7 +1031,7 @@ namespace Extreme.Statistics
         /// <returns>The externally studentized residual of each observation.</returns>
         public DenseVector GetExternallyStudentizedResiduals()
         {
-            if (!Computed) throw Model.YF();
+            if (!Computed) throw CreateNotComputedException();
 
             double errorSumOfSquares = AnovaTable.ErrorRow.SumOfSquares;
             double errorDegreesOfFreedom = degreesOfFreedom - 1;
@@ -1041,7 +1052,7 @@ namespace Extreme.Statistics
         /// <returns>The predicted residual for each observation.</returns>
         public DenseVector GetDeletedResiduals()
         {
-            if (!Computed) throw Model.YF();
+            if (!Computed) throw CreateNotComputedException();
 
             DenseVector result = Vector.Create(residuals.Length);
             for (int i = 0; i < residuals.Length; i++)
@@ -1057,7 +1068,7 @@ namespace Extreme.Statistics
         /// <returns>The studentized deleted residual of each observation.</returns>
         public DenseVector GetStudentizedDeletedResiduals()
         {
-            if (!Computed) throw Model.YF();
+            if (!Computed) throw CreateNotComputedException();
 
             DenseVector result = Vector.Create(residuals.Length);
 
@@ -1082,7 +1093,7 @@ namespace Extreme.Statistics
         /// <returns>The DFFITS for each observation.</returns>
         public DenseVector GetDffits()
         {
-            if (!Computed) throw Model.YF();
+            if (!Computed) throw CreateNotComputedException();
 
             DenseVector result = GetStudentizedDeletedResiduals();
 
@@ -1101,7 +1112,7 @@ namespace Extreme.Statistics
         /// <returns>Cook's Distance for each observation.</returns>
         public DenseVector GetCooksDistance()
         {
-            if (!Computed) throw Model.YF();
+            if (!Computed) throw CreateNotComputedException();
 
             DenseVector result = Vector.Create(residuals.Length);
             int parameterCount = observations.ColumnCount;
@@ -1124,7 +1135,7 @@ namespace Extreme.Statistics
         /// <returns>The variance inflation factor for each regressor.</returns>
         public DenseVector GetVarianceInflationFactors()
         {
-            if (!Computed) throw Model.YF();
+            if (!Computed) throw CreateNotComputedException();
 
             return varianceInflationFactors;
         }
@@ -1247,7 +1258,7 @@ namespace Extreme.Statistics
         {
             get
             {
-                if (!Computed) throw Model.YF();
+                if (!Computed) throw CreateNotComputedException();
                 return observations;
             }
             set { observations = value; }
@@ -1281,7 +1292,7 @@ namespace Extreme.Statistics
         ///<returns>An <see cref="OneSampleTest" /> object.</returns>
         public OneSampleTest GetNormalityOfResidualsTest(TestOfNormality test)
         {
-            if (!Computed) throw Model.YF();
+            if (!Computed) throw CreateNotComputedException();
             NumericalVariable residualVariable = new NumericalVariable(residuals);
 
             switch (test)
@@ -1327,7 +1338,7 @@ namespace Extreme.Statistics
                 throw new ArgumentNullException("independentValues");
             // Values are used in independent-variable order. When there is an intercept, parameter
             // i pairs with value i - 1.
-            if (!Computed) throw Model.YF();
+            if (!Computed) throw CreateNotComputedException();
             double result = 0;
             int first = noIntercept ? 0 : 1;
             if (!noIntercept) result = Parameters[0].Value;
@@ -1348,7 +1359,7 @@ namespace Extreme.Statistics
         {
             if (ReferenceEquals(independentValues, null))
                 throw new ArgumentNullException("independentValues");
-            if (!Computed) throw Model.YF();
+            if (!Computed) throw CreateNotComputedException();
 
             DenseVector parameters = BestFitParameters;
             DenseVector result = Vector.Create(independentValues.RowCount);
@@ -1380,7 +1391,7 @@ namespace Extreme.Statistics
             {
                 DenseVector values = x.AsDenseVector();
                 // Puts a leading 1 in front of x so the intercept variance takes part in x' C x.
-                x = new UnitBandVector(x.Length + 1, 0, x.O, UnitPosition.Start, values.StorageArray, values.Storage.Offset, values.StorageIncrement, true);
+                x = new UnitBandVector(x.Length + 1, 0, x.Length, UnitPosition.Start, values.StorageArray, values.Storage.Offset, values.StorageIncrement, true);
             }
 
             // The prediction variance adds s squared to the variance of the fitted mean.
@@ -1418,7 +1429,7 @@ namespace Extreme.Statistics
             if (!noIntercept)
             {
                 DenseVector values = x.AsDenseVector();
-                x = new UnitBandVector(x.Length + 1, 0, x.O, UnitPosition.Start, values.StorageArray, values.Storage.Offset, values.StorageIncrement, true);
+                x = new UnitBandVector(x.Length + 1, 0, x.Length, UnitPosition.Start, values.StorageArray, values.Storage.Offset, values.StorageIncrement, true);
             }
             // The variance of the fitted mean alone, with no s squared term, so this band is
             // narrower than the prediction band.
@@ -1448,7 +1459,7 @@ namespace Extreme.Statistics
         /// <returns>The matrix of the sums of squares and cross products.</returns>
         public SymmetricMatrix GetSumOfSquaresMatrix()
         {
-            if (!Computed) throw Model.YF();
+            if (!Computed) throw CreateNotComputedException();
 
             if (sumOfSquaresMatrix != null)
                 return sumOfSquaresMatrix;
@@ -1459,11 +1470,11 @@ namespace Extreme.Statistics
                 columnMeans = Vector.Create(Parameters.Count);
             columnMeans.SetToZero();
 
-            sumOfSquaresMatrix = Matrix.CreateSymmetric(observations.V);
+            sumOfSquaresMatrix = Matrix.CreateSymmetric(observations.ColumnCount);
 
             if (weights == null)
             {
-                totalWeight = observations.O;
+                totalWeight = observations.RowCount;
 
                 int count = 0;
                 foreach (Vector row in observations.Rows)
@@ -1472,9 +1483,9 @@ namespace Extreme.Statistics
                     // With unit weights, (1 - 1/count) is the same as (count - 1) / count in
                     // Welford's update.
                     double fraction = 1.0 / count;
-                    for (int j = 0; j < observations.V; j++)
+                    for (int j = 0; j < observations.ColumnCount; j++)
                     {
-                        for (int k = j; k < observations.V; k++)
+                        for (int k = j; k < observations.ColumnCount; k++)
                         {
                             sumOfSquaresMatrix[k, j] += (row[k] - columnMeans[k]) *
                                 (row[j] - columnMeans[j]) * (1.0 - fraction);
@@ -1494,9 +1505,9 @@ namespace Extreme.Statistics
                     weightSum += weights[index];
                     double fraction = weights[index] / weightSum;
 
-                    for (int j = 0; j < observations.V; j++)
+                    for (int j = 0; j < observations.ColumnCount; j++)
                     {
-                        for (int k = j; k < observations.V; k++)
+                        for (int k = j; k < observations.ColumnCount; k++)
                         {
                             // fraction * previousWeightSum = w * W_old / W_new, the weighted form
                             // of that update.
@@ -1544,7 +1555,7 @@ namespace Extreme.Statistics
                     if (scaleFactors[i] <= 0)
                         scaleFactors[i] = maxWeight * Elementary.Pow(2.2204460492503131E-16, 2);
                 }
-                scaleFactors.ApplyInPlace(x => Math.Sqrt(x));
+                scaleFactors.MapInPlace(x => Math.Sqrt(x));
 
                 response = (DenseVector)Vector.ElementwiseMultiply(responseValues, scaleFactors);
                 // Weighted least squares becomes ordinary least squares on rows scaled by sqrt(w).
@@ -1567,7 +1578,7 @@ namespace Extreme.Statistics
                     -observationCount + firstColumn).From(firstColumn);
 
                 ArrayFunctions.Add(augmented.ColumnCount - firstColumn,
-                    diagonal, Math.Sqrt(observations.O * ridgeParameter), diagonal);
+                    diagonal, Math.Sqrt(observations.RowCount * ridgeParameter), diagonal);
 
                 observations = augmented;
 
@@ -1602,7 +1613,7 @@ namespace Extreme.Statistics
             }
 
             Matrix factor;
-            if (observations.V == 0)
+            if (observations.ColumnCount == 0)
             {
                 factor = covariance;
             }
@@ -1619,7 +1630,7 @@ namespace Extreme.Statistics
                     // Applies Q' to the response in place. The first p entries then solve R b = Q'
                     // y.
                     qr.OrthogonalFactor.Solve(response, true);
-                    response.GetSubvector(0, observations.V - 1).CopyTo(coefficients);
+                    response.GetSubvector(0, observations.ColumnCount - 1).CopyTo(coefficients);
 
                     qr.UpperTriangularFactor.Solve(coefficients, true);
 
@@ -1682,7 +1693,7 @@ namespace Extreme.Statistics
             if (scaleFactors != null) observations.UnscaleRows(scaleFactors);
 
             residuals = responseValues.ToDenseVector();
-            predictedValues = observations * coefficients;
+            predictedValues = (DenseVector)(observations * coefficients);
 
             residuals.SubtractInPlace(predictedValues);
 
@@ -1710,7 +1721,7 @@ namespace Extreme.Statistics
                 covariance.UnscaleRowsAndColumns(columnScales);
                 coefficients.ElementwiseDivideInPlace(columnScales);
 
-                if (!noIntercept && covarianceMatrix.O > 1)
+                if (!noIntercept && covarianceMatrix.RowCount > 1)
                 {
                     interceptCovariances = (DenseVector)covarianceMatrix.GetRow(0, 1, covarianceMatrix.RowCount - 1);
                     // cov(b0, b) = -C * means, var(b0) = means' C means + 1/W, before the s

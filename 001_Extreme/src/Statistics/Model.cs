@@ -17,6 +17,9 @@ namespace Extreme.Statistics
         /// <summary>The data frame the model's variables come from, if it was built from one.</summary>
         protected IDataFrame dataFrame;
 
+        /// <summary>Which columns of <see cref="dataFrame"/> the model reads, if it was built from one.</summary>
+        internal CW YF;
+
         /// <summary>
         /// Initializes a model that takes at most the given numbers of dependent and independent
         /// variables.

@@ -36,6 +36,27 @@ namespace Extreme.Statistics
         public NumericalVariable(string name, Extreme.Mathematics.Vector data)
             : this(name, data == null ? null : data.ToArray(), true) { }
 
+        /// <summary>
+        /// Initializes a variable with the name and values of a table column; a DBNull or null
+        /// value is missing (NaN).
+        /// </summary>
+        public NumericalVariable(System.Data.DataColumn column)
+            : this(column == null ? null : column.ColumnName, ColumnValues(column), true) { }
+
+        private static double[] ColumnValues(System.Data.DataColumn column)
+        {
+            if (column == null)
+                throw new ArgumentNullException("column");
+            var rows = column.Table.Rows;
+            double[] data = new double[rows.Count];
+            for (int i = 0; i < data.Length; i++)
+            {
+                object value = rows[i][column];
+                data[i] = value is DBNull || value == null ? double.NaN : Convert.ToDouble(value, System.Globalization.CultureInfo.InvariantCulture);
+            }
+            return data;
+        }
+
         /// <summary>Initializes a view of another variable's values through a filter.</summary>
         private NumericalVariable(NumericalVariable source, Filter filter) : base(source.Name)
         {
@@ -235,6 +256,27 @@ namespace Extreme.Statistics
         }
 
         /// <summary>Gets the sum of the values that are not missing.</summary>
+        /// <summary>
+        /// The mean weighted by <paramref name="weights"/> (one weight for each value): the sum of
+        /// w x over the sum of w, leaving out missing values.
+        /// </summary>
+        public double GetWeightedMean(Extreme.Mathematics.Vector weights)
+        {
+            if (ReferenceEquals(weights, null))
+                throw new ArgumentNullException("weights");
+            if (weights.Length != Length)
+                throw new Extreme.Mathematics.DimensionMismatchException();
+            double sum = 0.0, totalWeight = 0.0;
+            for (int i = 0; i < Length; i++)
+            {
+                double x = this[i];
+                if (double.IsNaN(x)) continue;
+                sum += weights[i] * x;
+                totalWeight += weights[i];
+            }
+            return sum / totalWeight;
+        }
+
         public double Sum { get { return Stats.Sum(GetValidValues()); } }
 
         /// <summary>Gets the sum of the squares of the values that are not missing.</summary>

@@ -44,6 +44,12 @@ namespace Extreme.Mathematics.LinearAlgebra
             get { Decompose(); return upperTriangularFactor; }
         }
 
+        /// <summary>The square upper triangle R₁ in the first n rows of R.</summary>
+        public Matrix TrimmedUpperTriangularFactor
+        {
+            get { Decompose(); return TrimmedUpper(); }
+        }
+
         public Permutation ColumnPermutation
         {
             get { Decompose(); return columnPermutation; }
