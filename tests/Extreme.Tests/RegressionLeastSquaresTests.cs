@@ -1,5 +1,8 @@
 using System.ComponentModel;
+using System;
 using Extreme.Mathematics;
+using Extreme.Mathematics.Algorithms;
+using Extreme.Mathematics.EquationSolvers;
 using Extreme.Mathematics.LinearAlgebra;
 using Extreme.Statistics;
 using Xunit;
@@ -47,6 +50,36 @@ namespace Extreme.Tests
             Assert.Equal(1.1, b[0], 10);
             Assert.Equal(0.55, b[1], 10);
             Assert.Equal(0.55, b[2], 10);
+        }
+    
+        [Fact]
+        public void LogisticScoreEquationsSolvedByDogleg()
+        {
+            // The binary logistic fit solves Xᵀ(p - y) = 0 with Jacobian XᵀWX, W = p(1 - p). With
+            // one 0/1 predictor the estimates are the group log-odds: 1 of 4 at x = 0 gives
+            // ln(1/3), 3 of 4 at x = 1 gives ln 3, so the slope is 2 ln 3.
+            var design = Matrix.Create(new double[,] { { 1, 0 }, { 1, 0 }, { 1, 0 }, { 1, 0 }, { 1, 1 }, { 1, 1 }, { 1, 1 }, { 1, 1 } });
+            var y = Vector.Create(1.0, 0, 0, 0, 1, 1, 1, 0);
+            var p = Vector.Create(8);
+            var solver = new DoglegSystemSolver();
+            solver.TargetFunction = (x, result) =>
+            {
+                for (int i = 0; i < 8; i++)
+                    p[i] = 1 / (1 + Math.Exp(-(x[0] + design[i, 1] * x[1])));
+                return design.MultiplyTranspose(p - y);
+            };
+            solver.JacobianFunction = (x, result) =>
+            {
+                var information = Matrix.CreateSymmetric(2);
+                for (int i = 0; i < 8; i++)
+                    information.AddOuterProduct(p[i] * (1 - p[i]), design.GetRow(i));
+                return information;
+            };
+            solver.InitialGuess = Vector.Create(0.5, 0.5);
+            var estimate = solver.Solve();
+            Assert.Equal(AlgorithmStatus.Converged, solver.Status);
+            Assert.Equal(-Math.Log(3), estimate[0], 8);
+            Assert.Equal(2 * Math.Log(3), estimate[1], 8);
         }
     }
 }

@@ -60,6 +60,17 @@ namespace Extreme.Mathematics
         }
 
         /// <summary>
+        /// Creates a dense matrix with the values in the given order: the array itself as storage
+        /// when <paramref name="reuseValues"/> is true, otherwise a copy.
+        /// </summary>
+        public static DenseMatrix Create(int rowCount, int columnCount, double[] values, MatrixElementOrder elementOrder, bool reuseValues)
+        {
+            if (values == null)
+                throw new ArgumentNullException("values");
+            return new DenseMatrix(rowCount, columnCount, reuseValues ? values : (double[])values.Clone(), elementOrder);
+        }
+
+        /// <summary>
         /// Creates a dense matrix that uses <paramref name="storage"/> for its elements.
         /// </summary>
         public static DenseMatrix Create(int rowCount, int columnCount, Array2D<double> storage)

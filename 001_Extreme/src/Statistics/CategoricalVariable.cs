@@ -52,6 +52,22 @@ namespace Extreme.Statistics
             get { return scale; }
         }
 
+        /// <summary>
+        /// A numerical variable that is 1 where this variable has the level, 0 where it has
+        /// another level, and missing (NaN) where its value is missing.
+        /// </summary>
+        public NumericalVariable CreateIndicatorVariable(object level)
+        {
+            int levelIndex = scale.IndexOf(level);
+            double[] data = new double[Length];
+            for (int i = 0; i < data.Length; i++)
+            {
+                int index = GetLevelIndex(i);
+                data[i] = index < 0 ? double.NaN : index == levelIndex ? 1.0 : 0.0;
+            }
+            return new NumericalVariable(Name, data, true);
+        }
+
         /// <summary>Returns the index in the scale of the value at a position, or -1 when it is missing.</summary>
         public int GetLevelIndex(int index)
         {

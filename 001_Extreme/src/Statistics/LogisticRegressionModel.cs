@@ -70,7 +70,7 @@ namespace Extreme.Statistics {
         /// <param name="independentVariables">The independent variables.</param>
         public LogisticRegressionModel(System.Data.DataTable data,
             string dependentVariable, string[] independentVariables)
-            : this(new VariableCollection(data), dependentVariable, independentVariables) { }
+            : this(new VariableCollection(data, CultureInfo.CurrentCulture), dependentVariable, independentVariables) { }
 
         /// <summary>
         /// Initializes a new instance of the <see cref="LogisticRegressionModel"/> class.
@@ -188,7 +188,7 @@ namespace Extreme.Statistics {
         /// the other parameters attributes such as standard errors.</remarks>
         public DenseVector BestFitParameters {
             get {
-                if (!Computed) throw NotComputedException();
+                if (!Computed) throw CreateNotComputedException();
                 // Returns a new vector on each call, so changing it does not change the fitted
                 // parameters.
                 DenseVector result = Vector.Create(Parameters.Count);
@@ -205,7 +205,7 @@ namespace Extreme.Statistics {
         /// </summary>
         public DenseVector Residuals {
             get {
-                if (!Computed) throw NotComputedException();
+                if (!Computed) throw CreateNotComputedException();
                 return residuals;
             }
         }
@@ -216,7 +216,7 @@ namespace Extreme.Statistics {
         /// <value>The predicted values.</value>
         public DenseVector PredictedValues {
             get {
-                if (!Computed) throw NotComputedException();
+                if (!Computed) throw CreateNotComputedException();
                 // Gives the probability of the outcome coded 1 for each observation in the
                 // training data.
                 return (DenseVector)Vector.Apply(logisticFunction, observations * this.BestFitParameters);
@@ -302,7 +302,7 @@ namespace Extreme.Statistics {
         [System.ComponentModel.EditorBrowsable(EditorBrowsableState.Advanced)]
         public DenseMatrix ObservationMatrix {
             get {
-                if (!Computed) throw NotComputedException();
+                if (!Computed) throw CreateNotComputedException();
                 return observations;
             }
             set {
@@ -346,7 +346,7 @@ namespace Extreme.Statistics {
         /// <returns>The value of the dependent variable.</returns>
         public double Predict(Vector independentValues) {
             if (independentValues == null) throw new ArgumentNullException("independentValues");
-            if (!Computed) throw NotComputedException();
+            if (!Computed) throw CreateNotComputedException();
 
             double linkValue = 0.0;
 
@@ -366,13 +366,13 @@ namespace Extreme.Statistics {
         /// <returns>A vector of dependent values.</returns>
         public DenseVector Predict(Matrix independentValues) {
             if (independentValues == null) throw new ArgumentNullException("independentValues");
-            if (!Computed) throw NotComputedException();
+            if (!Computed) throw CreateNotComputedException();
 
             DenseVector bestFitParameters = this.BestFitParameters;
             // The parameter vector includes the intercept, so the matrix needs a leading column of
             // ones, in the same layout as ObservationMatrix.
             DenseVector linkValues = (DenseVector)(independentValues * bestFitParameters);
-            return (DenseVector)linkValues.ApplyInPlace(logisticFunction);
+            return (DenseVector)linkValues.MapInPlace(logisticFunction);
         }
         #endregion Predictions
 
@@ -382,7 +382,7 @@ namespace Extreme.Statistics {
         /// </summary>
         /// <returns>Information matrix.</returns>
         public SymmetricMatrix GetInformationMatrix() {
-            if (!Computed) throw NotComputedException();
+            if (!Computed) throw CreateNotComputedException();
             return informationMatrix;
         }
 
@@ -391,7 +391,7 @@ namespace Extreme.Statistics {
         /// </summary>
         /// <returns>Covariance matrix.</returns>
         public SymmetricMatrix GetCovarianceMatrix() {
-            if (!Computed) throw NotComputedException();
+            if (!Computed) throw CreateNotComputedException();
             return covarianceMatrix;
         }
 
@@ -406,7 +406,7 @@ namespace Extreme.Statistics {
             // probabilities, not the linear predictor. The Jacobian and the likelihood read it in
             // that form.
             observations.AddProductToVector(1.0, x, TransposeOperation.None, 0, linkValues);
-            Vector probabilities = linkValues.ApplyInPlace(logisticFunction);
+            Vector probabilities = linkValues.MapInPlace(logisticFunction);
             linkValues.CopyTo(this.residuals);
             this.residuals.SubtractInPlace(values);
             if (cases != null) {
@@ -542,7 +542,7 @@ namespace Extreme.Statistics {
                 observations.Storage, linkValueMatrix.Storage, 0, indicatorMatrix.Storage);
 
             // Exponentiate the link functions
-            indicatorMatrix.ApplyInPlace(Math.Exp);
+            indicatorMatrix.MapInPlace(Math.Exp);
 
             // Scale so the probabilities sum to 1, and we got ourselves an indicator
             // probability matrix.
@@ -706,7 +706,7 @@ namespace Extreme.Statistics {
         /// </summary>
         /// <returns>The logarithm of the likelihood.</returns>
         public override double GetLogLikelihood() {
-            if (!Computed) throw NotComputedException();
+            if (!Computed) throw CreateNotComputedException();
             if (this.logLikelihood > 0) {
                 double logLikelihood = 0;
                 double value;
@@ -770,7 +770,7 @@ namespace Extreme.Statistics {
         /// equal to the mean probability - i.e. the ratio of observations in the 'success' outcome
         /// to the total number of observations.</remarks>
         public double GetBaseLogLikelihood() {
-            if (!Computed) throw NotComputedException();
+            if (!Computed) throw CreateNotComputedException();
             if (this.baseLogLikelihood > 0) {
                 double successProbability;
                 double logLikelihood;
@@ -829,7 +829,7 @@ namespace Extreme.Statistics {
         /// </summary>
         /// <returns>A <see cref="SimpleHypothesisTest"/> object.</returns>
         public SimpleHypothesisTest GetLikelihoodRatioTest() {
-            if (!Computed) throw NotComputedException();
+            if (!Computed) throw CreateNotComputedException();
             switch (method) {
                 case LogisticRegressionMethod.Binary:
                     return new SimpleHypothesisTest(
@@ -855,8 +855,8 @@ namespace Extreme.Statistics {
         /// <returns>An object representing the result of the test.</returns>
         public SimpleHypothesisTest GetLikelihoodRatioTest(LogisticRegressionModel nestedModel) {
             if (nestedModel == null) throw new ArgumentNullException("nestedModel");
-            if (!Computed) throw NotComputedException();
-            if (!nestedModel.Computed) throw NotComputedException();
+            if (!Computed) throw CreateNotComputedException();
+            if (!nestedModel.Computed) throw CreateNotComputedException();
             // Containment is checked by the base model class. The degrees of freedom are the
             // difference in parameter counts.
             if (!this.Contains(nestedModel))
@@ -870,7 +870,7 @@ namespace Extreme.Statistics {
         /// Performs Wald's test on the model.
         /// </summary>
         public SimpleHypothesisTest GetWaldTest() {
-            if (!Computed) throw NotComputedException();
+            if (!Computed) throw CreateNotComputedException();
             Vector information = (Matrix)GetInformationMatrix() * this.parameters;
             return new SimpleHypothesisTest(information.DotProduct(this.parameters),
                 new ChiSquareDistribution(information.Length));
@@ -880,7 +880,7 @@ namespace Extreme.Statistics {
         /// Performs a Pearson goodness of fit test.
         /// </summary>
         public SimpleHypothesisTest GetPearsonGoodnessOfFitTest() {
-            if (!Computed) throw NotComputedException();
+            if (!Computed) throw CreateNotComputedException();
             double sumOfSquares = 0;
             for (int k = 0; k < values.Length; k++) {
                 double v = values[k] - linkValues[k];
@@ -899,7 +899,7 @@ namespace Extreme.Statistics {
         /// <param name="indexes">A set of indexes to the parameters to be tested.</param>
         /// <returns>The result is returned as a <see cref="SimpleHypothesisTest"/> object.</returns>
         public SimpleHypothesisTest GetWaldTest(int[] indexes) {
-            if (!Computed) throw NotComputedException();
+            if (!Computed) throw CreateNotComputedException();
             if (indexes == null) throw new ArgumentNullException("indexes");
 
             DenseVector subparameters = Vector.Create(this.parameters.Length);
@@ -917,7 +917,7 @@ namespace Extreme.Statistics {
         /// Gets McFadden's Pseudo-R-squared.
         /// </summary>
         public double GetMcFaddenPseudoRSquared() {
-            if (!Computed) throw NotComputedException();
+            if (!Computed) throw CreateNotComputedException();
             return 1.0 - Math.Exp(GetLogLikelihood() - GetBaseLogLikelihood());
         }
 
@@ -925,7 +925,7 @@ namespace Extreme.Statistics {
         /// Gets Cox and Snell's Pseudo-R-squared.
         /// </summary>
         public double GetCoxAndSnellPseudoRSquared() {
-            if (!Computed) throw NotComputedException();
+            if (!Computed) throw CreateNotComputedException();
             return 1.0 - Math.Exp(
                 -2 * (GetLogLikelihood() - GetBaseLogLikelihood()) / DependentVariable.Length);
         }
@@ -934,7 +934,7 @@ namespace Extreme.Statistics {
         /// Gets Nagelkerke's Pseudo-R-squared.
         /// </summary>
         public double GetNagelkerkePseudoRSquared() {
-            if (!Computed) throw NotComputedException();
+            if (!Computed) throw CreateNotComputedException();
             // Cox-Snell divided by its largest possible value, 1 - exp(2 * base log-likelihood /
             // n), which scales the result so that 1 can be reached.
             return GetCoxAndSnellPseudoRSquared()

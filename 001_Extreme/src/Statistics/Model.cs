@@ -68,6 +68,25 @@ namespace Extreme.Statistics
             return ToString();
         }
 
+        /// <summary>
+        /// Whether <paramref name="other"/> is nested in this model: the same dependent variables,
+        /// and each of its independent variables is one of this model's.
+        /// </summary>
+        protected bool Contains(Model other)
+        {
+            if (other == null)
+                throw new ArgumentNullException("other");
+            if (other.dependentVariables.Count != dependentVariables.Count)
+                return false;
+            for (int i = 0; i < dependentVariables.Count; i++)
+                if (!ReferenceEquals(other.dependentVariables[i], dependentVariables[i]))
+                    return false;
+            foreach (var variable in other.independentVariables)
+                if (!independentVariables.Contains(variable))
+                    return false;
+            return true;
+        }
+
         /// <summary>The exception for a result asked of a model that has not been computed.</summary>
         protected static InvalidOperationException CreateNotComputedException()
         {

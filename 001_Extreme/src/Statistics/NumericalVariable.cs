@@ -277,6 +277,9 @@ namespace Extreme.Statistics
             return sum / totalWeight;
         }
 
+        /// <summary>The standard deviation divided by the mean.</summary>
+        public double CoefficientOfVariation { get { return StandardDeviation / Mean; } }
+
         public double Sum { get { return Stats.Sum(GetValidValues()); } }
 
         /// <summary>Gets the sum of the squares of the values that are not missing.</summary>

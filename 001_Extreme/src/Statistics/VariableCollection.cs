@@ -151,6 +151,12 @@ namespace Extreme.Statistics
             }
         }
 
+        /// <summary>Gets the observations: the rows across the variables of the collection.</summary>
+        public ObservationCollection Observations
+        {
+            get { return new ObservationCollection(this); }
+        }
+
         /// <summary>Gets or sets the filter the variables of the collection share.</summary>
         public Filter Filter
         {
@@ -195,6 +201,26 @@ namespace Extreme.Statistics
         public SortOrder SortOrder
         {
             get { return sortOrder; }
+        }
+    }
+
+    /// <summary>
+    /// The observations of a <see cref="VariableCollection"/>: one for each position of its
+    /// variables.
+    /// </summary>
+    public class ObservationCollection
+    {
+        private readonly VariableCollection variables;
+
+        internal ObservationCollection(VariableCollection variables)
+        {
+            this.variables = variables;
+        }
+
+        /// <summary>Gets the number of observations: the length of the variables (0 without any).</summary>
+        public int Count
+        {
+            get { return variables.Count == 0 ? 0 : variables[0].Length; }
         }
     }
 }

@@ -122,6 +122,33 @@ namespace Extreme.Mathematics.LinearAlgebra
             elementOrder = MatrixElementOrder.ColumnMajor;
         }
 
+        /// <summary>Replaces each element by the function's value of it, in place.</summary>
+        public DenseMatrix MapInPlace(Func<double, double> function)
+        {
+            if (function == null)
+                throw new ArgumentNullException("function");
+            for (int j = 0; j < columnCount; j++)
+                for (int i = 0; i < rowCount; i++)
+                    this[i, j] = function(this[i, j]);
+            return this;
+        }
+
+        /// <summary>Adds the outer product x xᵀ of the vector with itself to this square matrix, in place.</summary>
+        public DenseMatrix AddOuterProduct(Vector vector)
+        {
+            if (ReferenceEquals(vector, null))
+                throw new ArgumentNullException("vector");
+            if (vector.Length != rowCount || vector.Length != columnCount)
+                throw new DimensionMismatchException();
+            for (int j = 0; j < columnCount; j++)
+            {
+                double xj = vector[j];
+                for (int i = 0; i < rowCount; i++)
+                    this[i, j] += vector[i] * xj;
+            }
+            return this;
+        }
+
         /// <summary>
         /// The position in the storage array of element (row, column).
         /// </summary>

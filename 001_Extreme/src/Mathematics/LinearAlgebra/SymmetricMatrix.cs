@@ -1477,6 +1477,8 @@ namespace Extreme.Mathematics.LinearAlgebra
     {
       // Check params
       ThrowHelper.CheckProductDimensions(this, vector, trans, resultVector);
+      if (object.ReferenceEquals(resultVector, null))
+        resultVector = Vector.Create(this.RowCount);
       var denseVector = vector as DenseVector;
       if (object.ReferenceEquals(denseVector, null))
         denseVector = vector.ToDenseVector();
