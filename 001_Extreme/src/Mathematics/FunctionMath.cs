@@ -22,6 +22,15 @@ namespace Extreme.Mathematics
             return (4 * fine - coarse) / 3;
         }
 
+        /// <summary>
+        /// Returns the integral of <paramref name="function"/> from <paramref name="lowerBound"/>
+        /// to <paramref name="upperBound"/> by adaptive Gauss-Kronrod quadrature.
+        /// </summary>
+        public static double Integrate(Func<double, double> function, double lowerBound, double upperBound)
+        {
+            return new Calculus.AdaptiveIntegrator().Integrate(function, lowerBound, upperBound);
+        }
+
         /// <summary>Returns a function that computes the derivative of <paramref name="function"/> numerically.</summary>
         public static Func<double, double> GetNumericalDifferentiator(Func<double, double> function)
         {

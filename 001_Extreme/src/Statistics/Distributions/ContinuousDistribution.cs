@@ -56,6 +56,15 @@ namespace Extreme.Statistics.Distributions
             return InverseDistributionFunction(random.NextDouble());
         }
 
+        /// <summary>Fills <paramref name="values"/> with random values from the distribution.</summary>
+        public void Sample(Random random, Vector values)
+        {
+            if (values == null)
+                throw new ArgumentNullException("values");
+            for (int i = 0; i < values.Length; i++)
+                values[i] = Sample(random);
+        }
+
         /// <summary>Gets whether the density is symmetrical about the mean.</summary>
         public virtual bool IsSymmetrical
         {

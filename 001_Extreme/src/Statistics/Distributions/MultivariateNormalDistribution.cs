@@ -140,7 +140,7 @@ namespace Extreme.Statistics.Distributions {
 					var eigs = covarianceMatrix.GetEigenvalueDecomposition();
 					// Negative eigenvalues from rounding are clipped to zero before the root. For
 					// example, eigenvalues 4 and -1e-12 give column scales 2 and 0.
-					factor = eigs.RealEigenvectors.ScaleColumns(Vector.Sqrt(Vector.Max(eigs.RealEigenvalues, 0)));
+					factor = eigs.RealEigenvectors.ScaleColumns(Vector.Sqrt(Vector.Max(0, eigs.RealEigenvalues)));
 				}
 			}
 			var dim = mean.Length;
@@ -479,12 +479,12 @@ namespace Extreme.Statistics.Distributions {
 							// 1].
 							gsCol.SetValue(Math.Abs(2 * (rnd % 1) - 1), ii);
 						}
-						Vector ehat = gsCol.ElementwiseMultiplyInPlace(gb).ApplyInPlace(pDinv);
+						Vector ehat = gsCol.ElementwiseMultiplyInPlace(gb).MapInPlace(pDinv);
 
 						Vector y = gb.SetValue(ci[j]);
 						gb.SubtractInPlace(lower.GetRow(j, 0, j - 1) * gs.GetSubmatrix(0, j - 1, 0, gs.ColumnCount - 1));
 
-						var temp = gb.ApplyInPlace(pDist);
+						var temp = gb.MapInPlace(pDist);
 						var tempinter = gm.ElementwiseMultiplyInPlace(gb);
 					}
 

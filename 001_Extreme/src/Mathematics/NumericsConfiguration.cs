@@ -1,0 +1,24 @@
+using System;
+
+namespace Extreme.Mathematics
+{
+    /// <summary>
+    /// Settings shared by the whole library.
+    /// </summary>
+    public static class NumericsConfiguration
+    {
+        private static Random defaultRandomNumberGenerator = new Random();
+
+        /// <summary>Gets or sets the random number generator used where none is given.</summary>
+        public static Random DefaultRandomNumberGenerator
+        {
+            get { return defaultRandomNumberGenerator; }
+            set
+            {
+                if (value == null)
+                    throw new ArgumentNullException("value");
+                defaultRandomNumberGenerator = value;
+            }
+        }
+    }
+}
