@@ -223,4 +223,28 @@ namespace Extreme.Statistics
             get { return variables.Count == 0 ? 0 : variables[0].Length; }
         }
     }
+
+    /// <summary>
+    /// One observation of a <see cref="VariableCollection"/>: the values of its variables at one
+    /// position, read and written by variable name.
+    /// </summary>
+    public class Observation
+    {
+        private readonly VariableCollection variables;
+        private readonly int index;
+
+        internal Observation(VariableCollection variables, int index)
+        {
+            this.variables = variables;
+            this.index = index;
+        }
+
+        /// <summary>Gets or sets the value of the named variable in this observation.</summary>
+        public object this[string name]
+        {
+            get { return variables[name].GetValue(index); }
+            set { variables[name].SetValue(value, index); }
+        }
+    }
 }
+
