@@ -9,6 +9,12 @@ namespace Extreme
     {
         /// <summary>An empty array of types, for looking up parameterless constructors.</summary>
         public static readonly Type[] EmptyTypeArray = Type.EmptyTypes;
+
+        /// <summary>π.</summary>
+        public const double Pi = Math.PI;
+
+        /// <summary>The natural logarithm of 2π.</summary>
+        public const double Ln2Pi = 1.8378770664093454836;
     }
 
     /// <summary>

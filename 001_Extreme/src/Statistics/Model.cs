@@ -59,6 +59,12 @@ namespace Extreme.Statistics
             computed = true;
         }
 
+        /// <summary>Marks the model as not computed, after a change of its settings.</summary>
+        protected void ResetComputation()
+        {
+            computed = false;
+        }
+
         /// <summary>Does the work of fitting the model.</summary>
         protected abstract void ComputeModel();
 

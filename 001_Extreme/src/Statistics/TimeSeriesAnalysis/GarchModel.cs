@@ -130,7 +130,7 @@ namespace Extreme.Statistics.TimeSeriesAnalysis
                 sigmaSquared[t] = s;
             }
 
-            return 0.5 * (this.length - d) * Const.Ln2Pi + 0.5 * logL;
+            return 0.5 * (this.length - d) * Constants.Ln2Pi + 0.5 * logL;
         }
         private Vector NormalGradient(Vector arc, Vector gradient)
         {
@@ -220,10 +220,10 @@ namespace Extreme.Statistics.TimeSeriesAnalysis
             if (nu < 200)
             {
                 result -= (length - d) * (M.Special.LogGamma((nu + 1) / 2)
-                    - M.Special.LogGamma(nu / 2) - 0.5 * Math.Log(Const.Pi * (nu - 2)));
+                    - M.Special.LogGamma(nu / 2) - 0.5 * Math.Log(Constants.Pi * (nu - 2)));
             }
             else
-                result += 0.5 * (length - d) * Const.Ln2Pi;
+                result += 0.5 * (length - d) * Constants.Ln2Pi;
             return result;
         }
         private Vector StudentTGradient(Vector arc, Vector gradient)

@@ -17,6 +17,19 @@ namespace Extreme.Statistics.TimeSeriesAnalysis
             DependentVariables.Add(variable);
         }
 
+        private ParameterCollection parameters;
+
+        /// <summary>Gets the model parameters.</summary>
+        public ParameterCollection Parameters
+        {
+            get
+            {
+                if (parameters == null)
+                    parameters = new ParameterCollection(this);
+                return parameters;
+            }
+        }
+
         /// <summary>Gets the series the model describes.</summary>
         public NumericalVariable DependentVariable
         {
