@@ -4,7 +4,7 @@ Partial Module RegressionModule
     ''' Builds the file selection from CurrentTitle. A blank or all-space title adds no level, so
     ''' SelectedCount ends at 0 and ErrorMessage is set.
     ''' </summary>
-    Public Sub InitializeFileList(ByRef CurrentTitle As String, ByRef ab As TestResultTypes.DataSourceItem, ByRef Vars() As MATypes.SpotSet)
+    Public Sub InitializeFileList(ByRef CurrentTitle As String, ByRef ab As TestResultTypes.DataSourceItem, ByRef Vars() As MicroarrayFiles.SpotSet)
         Dim Ib As Int32, Ir As Int32, Jt As Int32
         Dim SortLabels() As String
         Dim Initials(1) As String
@@ -60,9 +60,9 @@ Partial Module RegressionModule
     ''' Spots is sized for one record per row and cut to the kept count at the end. Slot 0 is
     ''' unused.
     ''' </summary>
-    Public Sub ReadSpotFiles(ByRef ab As TestResultTypes.DataSourceItem, ByRef AL As TestResultTypes.AnalysisState, ByRef Spots() As MATypes.SpotRecord)
+    Public Sub ReadSpotFiles(ByRef ab As TestResultTypes.DataSourceItem, ByRef AL As TestResultTypes.AnalysisState, ByRef Spots() As MicroarrayFiles.SpotRecord)
         Dim Case1 As Int32, ib As Int32, Jt As Int32
-        Dim Mfjo(0) As MATypes.MAFileType
+        Dim Mfjo(0) As MicroarrayFiles.MAFileType
         ab.Factors(1).Var.InternalType = BRAVATRO.Enums._InternalType.Text
         Dim MissingPattern As Boolean, No As Int32, LastRow As Int32, Ir As Int32
         Dim JJ() As Double
@@ -122,7 +122,7 @@ Partial Module RegressionModule
     ''' 2, then D = 1, SSCP = 1·(4 - 2) = 2, and the mean becomes 3.
     ''' </summary>
     Public Sub ComputeRegressionStats(ByRef ab As TestResultTypes.DataSourceItem, ByRef AL As TestResultTypes.AnalysisState, _
-     ByRef Spots() As MATypes.SpotRecord, ByRef i As Int32, ByRef SSCP As Double(,), ByRef XSSCP As Double(,), _
+     ByRef Spots() As MicroarrayFiles.SpotRecord, ByRef i As Int32, ByRef SSCP As Double(,), ByRef XSSCP As Double(,), _
      ByRef ASSCP As Double(,), ByRef mxN() As Double, ByRef var() As Int32, _
      ByRef D1() As Double, ByRef Sum() As Double, ByRef Avg() As Double)
         Dim D As Double, D2 As Double
@@ -200,7 +200,7 @@ Partial Module RegressionModule
     ''' Info(1) is the number of outputs per row, capped at AL.DirtyNumber. A value of 0 writes
     ''' nothing.
     ''' </summary>
-    Public Sub ComputeSpotValues(ByRef AL As TestResultTypes.AnalysisState, ByRef Spots() As MATypes.SpotRecord, _
+    Public Sub ComputeSpotValues(ByRef AL As TestResultTypes.AnalysisState, ByRef Spots() As MicroarrayFiles.SpotRecord, _
         ByRef x As Double(,), ByRef Info() As Int32, ByRef Sims2 As Int32(,), ByRef Sims() As Double, ByRef Dists() As Double, ByRef Depend As Double(,))
         Dim X1 As Int32, It As Int32
         Dim gI As Int32 = Info(1)
