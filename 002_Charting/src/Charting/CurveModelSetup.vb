@@ -122,6 +122,17 @@ Module CurveModelSetup
     End Sub
 
     ''' <summary>
+    ''' Puts the user's start values into Beta: parameter J (1 to FG.NumParms) whose SVFlag is set
+    ''' takes FG.SV(J) in place of the computed start.
+    ''' </summary>
+    Public Sub SetParameterVector(ByRef FG As CurveFit.CFGroupType, ByRef Beta() As Double)
+        Dim J As Integer
+        For J = 1 To FG.NumParms
+            If FG.SVFlag(J) <> 0 Then Beta(J) = FG.SV(J)
+        Next J
+    End Sub
+
+    ''' <summary>
     ''' Fills FG with the model text, parameter names, bounds and starting Beta values for
     ''' FT.FPT.ModelType. The ReDims below clear any values from an earlier call.
     ''' </summary>
