@@ -48,3 +48,21 @@ Public Class ProcsFourStatisticsTests
         Assert.Equal(2.0, fg.Beta(1))
     End Sub
 End Class
+
+Public Class ProcsFourHotellingTests
+    <Fact>
+    Public Sub OneVariableT2IsNTimesMeanSquaredOverVariance()
+        ' N 10, mean 2, variance 4: T2 = 10 * 2 * 2 / 4 = 10, on 1 and 9 degrees of freedom.
+        Dim g As New StatTypes.T2GroupType
+        g.N = 10
+        g.Mean = New Double() {0, 2}
+        g.Vc = New Double(1, 1) {}
+        g.Vc(1, 1) = 4
+        Dim r As New StatTypes.ItemRecord
+        HotellingT2Analysis.ComputeGroupT2(1, g, r)
+        Assert.Equal(10.0, r.T2Value, 9)
+        Assert.Equal(9.0, r.Df2)
+        ' One variable: T2 is t squared, so p is the two-sided t test's for t = sqrt(10) on 9 df, 0.0115.
+        Assert.Equal(0.0115, r.PValue, 4)
+    End Sub
+End Class
