@@ -69,7 +69,7 @@ Partial Public NotInheritable Class PanelFrm
 							' by the form's CancelClick flag, not by the returned DialogResult.
 							rv = ScatterPlotFrm1.ShowDialog
 							' If user clicked OK, Save Cancel setting
-							If Not (ScatterPlotFrm1.CancelClick) Then
+							If Not (ScatterPlotFrm1.Cancelled) Then
 								' Records(index).InputOK is used as an index twice: into Records
 								' for the stored check state, and into Checkbox1 for the control
 								' to update. A linked record and its check box therefore share the
@@ -132,7 +132,7 @@ Partial Public NotInheritable Class PanelFrm
 							Dim rv As DialogResult
 							rv = ScatterPlotErrorFrm.ShowDialog
 							' If user clicked OK, Save Cancel setting
-							If Not (ScatterPlotErrorFrm.CancelClick) Then
+							If Not (ScatterPlotErrorFrm.Cancelled) Then
 								If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 								' Get the name of the column
 								Records(index).FilespecArray(0) = ScatterPlotErrorFrm.Frm.InString
@@ -161,7 +161,7 @@ Partial Public NotInheritable Class PanelFrm
 						Dim rv As DialogResult
 						rv = ECGDisplay1Frm.ShowDialog
 						' If user clicked OK, Save Cancel setting
-						If Not (ECGDisplay1Frm.CancelClick) Then
+						If Not (ECGDisplay1Frm.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
 							Records(index).FilespecArray(0) = ECGDisplay1Frm.Frm.InString
@@ -188,7 +188,7 @@ Partial Public NotInheritable Class PanelFrm
 							Dim rv As DialogResult
 							rv = ScatterPlotFrm1.ShowDialog
 							' If user clicked OK, Save Cancel setting
-							If Not (ScatterPlotFrm1.CancelClick) Then
+							If Not (ScatterPlotFrm1.Cancelled) Then
 								If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 								' Get the name of the column
 								Records(index).FilespecArray(0) = ScatterPlotFrm1.Frm.InString
@@ -226,7 +226,7 @@ Partial Public NotInheritable Class PanelFrm
 							rv = ScatterPlot3DFrm.ShowDialog
 							
 							' If user clicked OK, Save Cancel setting
-							If Not (ScatterPlot3DFrm.CancelClick) Then
+							If Not (ScatterPlot3DFrm.Cancelled) Then
 								If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 								' Get the name of the column
 								Records(index).FilespecArray(0) = ScatterPlot3DFrm.Frm.InString
@@ -260,7 +260,7 @@ Partial Public NotInheritable Class PanelFrm
 							Dim rv As DialogResult
 							rv = SurfacePlot3DFrm.ShowDialog
 							' If user clicked OK, Save Cancel setting
-							If Not (SurfacePlot3DFrm.CancelClick) Then
+							If Not (SurfacePlot3DFrm.Cancelled) Then
 								If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 								' Get the name of the column
 								Records(index).FilespecArray(0) = SurfacePlot3DFrm.Frm.InString
@@ -285,7 +285,7 @@ Partial Public NotInheritable Class PanelFrm
 						Dim rv As DialogResult
 						rv = RegressionPlotFrm.ShowDialog
 						' If user clicked OK, Save Cancel setting
-						If Not (RegressionPlotFrm.CancelClick) Then
+						If Not (RegressionPlotFrm.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
 							Records(index).FilespecArray(0) = RegressionPlotFrm.Frm.InString
@@ -308,7 +308,7 @@ Partial Public NotInheritable Class PanelFrm
 						Dim rv As DialogResult
 						rv = RegressionPlot2Frm.ShowDialog
 						' If user clicked OK, Save Cancel setting
-						If Not (RegressionPlot2Frm.CancelClick) Then
+						If Not (RegressionPlot2Frm.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
 							Records(index).FilespecArray(0) = RegressionPlot2Frm.Frm.InString
@@ -331,7 +331,7 @@ Partial Public NotInheritable Class PanelFrm
 						Dim rv As DialogResult
 						rv = CurveFitPlotFrm.ShowDialog
 						' If user clicked OK, Save Cancel setting
-						If Not (CurveFitPlotFrm.CancelClick) Then
+						If Not (CurveFitPlotFrm.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
 							Records(index).FilespecArray(0) = CurveFitPlotFrm.Frm.InString
@@ -355,7 +355,7 @@ Partial Public NotInheritable Class PanelFrm
 						Dim rv As DialogResult
 						rv = FormName17.ShowDialog
 						' If user clicked OK, Save Cancel setting
-						If Not (FormName17.CancelClick) Then
+						If Not (FormName17.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
 							Records(index).FilespecArray(0) = FormName17.Frm.InString
@@ -386,7 +386,7 @@ Partial Public NotInheritable Class PanelFrm
 						Dim rv As DialogResult
 						rv = FormName20.ShowDialog
 						' If user clicked OK, Save Cancel setting
-						If Not (FormName20.CancelClick) Then
+						If Not (FormName20.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
 							Records(index).FilespecArray(0) = FormName20.Frm.InString
@@ -417,7 +417,7 @@ Partial Public NotInheritable Class PanelFrm
 						Dim rv As DialogResult
 						rv = FormName22.ShowDialog
 						' If user clicked OK, Save Cancel setting
-						If Not (FormName22.CancelClick) Then
+						If Not (FormName22.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
 							Records(index).FilespecArray(0) = FormName22.Frm.InString
@@ -446,7 +446,7 @@ Partial Public NotInheritable Class PanelFrm
 						rv = FormName9.ShowDialog()
 						
 						' If user clicked OK, Save Cancel setting
-						If Not (FormName9.CancelClick) Then
+						If Not (FormName9.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
 							Records(index).FilespecArray(0) = FormName9.Frm.InString
@@ -514,7 +514,7 @@ Partial Public NotInheritable Class PanelFrm
 						rv = FormName19.ShowDialog
 						
 						' If user clicked OK, Save Cancel setting
-						If Not (FormName19.CancelClick) Then
+						If Not (FormName19.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
 							Records(index).FilespecArray(0) = FormName19.Frm.InString
@@ -542,7 +542,7 @@ Partial Public NotInheritable Class PanelFrm
 						Dim rv As DialogResult = HistogramFrm.ShowDialog
 						
 						' If user clicked OK, Save Cancel setting
-						If Not (HistogramFrm.CancelClick) Then
+						If Not (HistogramFrm.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
 							Records(index).FilespecArray(0) = HistogramFrm.Frm.InString
@@ -562,7 +562,7 @@ Partial Public NotInheritable Class PanelFrm
 						Dim rv As DialogResult
 						rv = RocPlotFrm.ShowDialog()
 						' If user clicked OK, Save Cancel setting
-						If Not (RocPlotFrm.CancelClick) Then
+						If Not (RocPlotFrm.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
 							Records(index).FilespecArray(0) = RocPlotFrm.Frm.InString
@@ -584,7 +584,7 @@ Partial Public NotInheritable Class PanelFrm
 						Dim rv As DialogResult
 						rv = ECGDisplay2Frm.ShowDialog()
 						' If user clicked OK, Save Cancel setting
-						If Not (ECGDisplay2Frm.CancelClick) Then
+						If Not (ECGDisplay2Frm.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
 							Records(index).FilespecArray(0) = ECGDisplay2Frm.Frm.InString
@@ -607,7 +607,7 @@ Partial Public NotInheritable Class PanelFrm
 						rv = PassingBablokFrm.ShowDialog()
 						
 						' If user clicked OK, Save Cancel setting
-						If Not (PassingBablokFrm.CancelClick) Then
+						If Not (PassingBablokFrm.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Only the first FilespecArray entry of the clicked record is written
 							' back; other entries stay as loaded.
@@ -633,7 +633,7 @@ Partial Public NotInheritable Class PanelFrm
 						Dim rv As DialogResult
 						rv = FormName24.ShowDialog
 						' If user clicked OK, Save Cancel setting
-						If Not (FormName24.CancelClick) Then
+						If Not (FormName24.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
 							Records(index).FilespecArray(0) = FormName24.Frm.InString
@@ -659,7 +659,7 @@ Partial Public NotInheritable Class PanelFrm
 						Dim rv As DialogResult
 						rv = FormName21.ShowDialog
 						' If user clicked OK, Save Cancel setting
-						If Not (FormName21.CancelClick) Then
+						If Not (FormName21.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
 							Records(index).FilespecArray(0) = FormName21.Frm.InString
@@ -682,7 +682,7 @@ Partial Public NotInheritable Class PanelFrm
 						Dim rv As DialogResult
 						rv = KaplanMeierFrm.ShowDialog()
 						' If user clicked OK, Save Cancel setting
-						If Not (KaplanMeierFrm.CancelClick) Then
+						If Not (KaplanMeierFrm.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
 							Records(index).FilespecArray(0) = KaplanMeierFrm.Frm.InString
@@ -704,7 +704,7 @@ Partial Public NotInheritable Class PanelFrm
 						Dim rv As DialogResult
 						rv = QCChartFrm.ShowDialog()
 						' If user clicked OK, Save Cancel setting
-						If Not (QCChartFrm.CancelClick) Then
+						If Not (QCChartFrm.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
 							Records(index).FilespecArray(0) = QCChartFrm.Frm.InString
