@@ -66,3 +66,20 @@ Public Class ProcsFourHotellingTests
         Assert.Equal(0.0115, r.PValue, 4)
     End Sub
 End Class
+
+Public Class ProcsFourSphericityTests
+    <Fact>
+    Public Sub MauchlyTestOfTwoContrastsWithVariancesFourAndOne()
+        ' W = det / (trace / p)^p = 4 / 2.5^2 = 0.64. N 20, 2 groups: correction 1 - 12 / 216, so
+        ' (N - g) * correction = 17 and chi-square = -17 ln 0.64 = 7.5869 on 2 df, whose upper tail
+        ' is exp(-7.5869 / 2) = 0.02252.
+        Dim m(0, 2, 2) As Double
+        m(0, 1, 1) = 4 : m(0, 2, 2) = 1
+        Dim w, chi, df, p As Double
+        Statistics2.ComputeSignificance(20, 2, 2, 2, m, w, chi, df, p)
+        Assert.Equal(0.64, w, 9)
+        Assert.Equal(2.0, df)
+        Assert.Equal(7.5869, chi, 3)
+        Assert.Equal(0.02252, p, 4)
+    End Sub
+End Class
