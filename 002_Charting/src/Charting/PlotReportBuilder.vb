@@ -110,16 +110,16 @@ Partial Friend NotInheritable Class PlotReportBuilder
 					'Display the box plot dialog.
 					With AppContext.ChartFormFactory.GetBoxPlotForm()
 						'Tell the dialog which database to use
-						AppContext.ChartFormFactory.GetBoxPlotForm().DataInputType = boxPlotIn.SPL.ProcDataInputType
+						AppContext.ChartFormFactory.GetBoxPlotForm().ProcDataInputType = boxPlotIn.SPL.ProcDataInputType
 						AppContext.ChartFormFactory.GetBoxPlotForm().FormType = boxPlotIn.SPL.Formtype
 						'Copy the parameters to the dialog
-						.BoxPlotIn.SPL = CType(boxPlotIn.SPL.Clone, ChartStructures.SpInParmsType)
-						.BoxPlotIn.InString = dataRecords(recordIndex).Formula(0)
-						.BoxPlotIn.XYData = CType(boxPlotIn.XYData.Clone, ChartStructures.PlotArrayType())
+						.BPStructureIn.SPL = CType(boxPlotIn.SPL.Clone, ChartStructures.SpInParmsType)
+						.BPStructureIn.InString = dataRecords(recordIndex).Formula(0)
+						.BPStructureIn.XYData = CType(boxPlotIn.XYData.Clone, ChartStructures.PlotArrayType())
 						Dim answer As System.Windows.Forms.DialogResult = AppContext.ChartFormFactory.GetBoxPlotForm().ShowDialog
 						'Transfer parameters BACK from dialog
 						If Not AppContext.ChartFormFactory.GetBoxPlotForm().Cancelled Then
-							dataRecords(recordIndex).Formula(0) = .BoxPlotIn.InString 'Copy back the formula
+							dataRecords(recordIndex).Formula(0) = .BPStructureIn.InString 'Copy back the formula
 						End If
 						' The formula has already been read back, so disposing the form here loses
 						' nothing.
