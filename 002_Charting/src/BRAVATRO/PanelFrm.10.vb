@@ -369,16 +369,16 @@ Partial Public NotInheritable Class PanelFrm
 					Cursor.Current = Cursors.WaitCursor
 					Dim FormName20 As BarChartFrm = BarChartFrm
 					' Ids 71 and 72 open the same BarChartFrm and differ only in FormType. Here
-					' the record's PlotSubType goes into Plot.PlotType, not into SPL.PlotSubType.
+					' the record's PlotSubType goes into BarChart.PlotType, not into SPL.PlotSubType.
 					Select Case PlotType
 						Case 71
 							FormName20.FormType = Enums._FormType.BarChartFrm1
 						Case 72
 							FormName20.FormType = Enums._FormType.BarChartFrm2
 					End Select
-					FormName20.Plot.PlotType = Records(index).PlotSubType
-					FormName20.Frm.SPL.GraphicsInitType = 1
-					FormName20.Frm.InString = Records(index).FilespecArray(0)
+					FormName20.BarChart.PlotType = Records(index).PlotSubType
+					FormName20.PlotIn.SPL.GraphicsInitType = 1
+					FormName20.PlotIn.InString = Records(index).FilespecArray(0)
 					Try
 						ReportSettings.InputOK = Records(index).InputOK > 0
 						If ReportSettings.InputOK Then ReportSettings.CheckListboxVal = Records(Records(index).InputOK).FilespecArray(0)
@@ -389,7 +389,7 @@ Partial Public NotInheritable Class PanelFrm
 						If Not (FormName20.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
-							Records(index).FilespecArray(0) = FormName20.Frm.InString
+							Records(index).FilespecArray(0) = FormName20.PlotIn.InString
 						End If
 					Catch
 					End Try
@@ -496,14 +496,14 @@ Partial Public NotInheritable Class PanelFrm
 					' and ProcDataInputType is set to 4. Otherwise ProcDataInputType keeps
 					' whatever the form starts with.
 					If ProcIdNum = 391 Or ProcIdNum = 392 Then
-						FormName19.Frm.SPL.ProcDataInputType = 4
-						FormName19.Frm.SPL.YErrorInputType = Records(25).FilespecArray(0)
+						FormName19.BPStructureIn.SPL.ProcDataInputType = 4
+						FormName19.BPStructureIn.SPL.YErrorInputType = Records(25).FilespecArray(0)
 					Else
-						FormName19.Frm.SPL.YErrorInputType = 1
+						FormName19.BPStructureIn.SPL.YErrorInputType = 1
 					End If
-					FormName19.Frm.SPL.GraphicsInitType = 1
+					FormName19.BPStructureIn.SPL.GraphicsInitType = 1
 					
-					FormName19.Frm.InString = Records(index).FilespecArray(0)
+					FormName19.BPStructureIn.InString = Records(index).FilespecArray(0)
 					
 					Try
 						ReportSettings.InputOK = Records(index).InputOK > 0
@@ -517,7 +517,7 @@ Partial Public NotInheritable Class PanelFrm
 						If Not (FormName19.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
-							Records(index).FilespecArray(0) = FormName19.Frm.InString
+							Records(index).FilespecArray(0) = FormName19.BPStructureIn.InString
 						End If
 					Catch
 					End Try
@@ -647,9 +647,9 @@ Partial Public NotInheritable Class PanelFrm
 					
 					Cursor.Current = Cursors.WaitCursor
 					FormName21 = ContourPlotFrm
-					FormName21.Frm.SPL.GraphicsInitType = 1
-					FormName21.Frm.InString = Records(index).FilespecArray(0)
-					FormName21.Plot.PlotSubType = Records(index).PlotSubType
+					FormName21.ContourInput.SPL.GraphicsInitType = 1
+					FormName21.ContourInput.InString = Records(index).FilespecArray(0)
+					FormName21.ContourPlot.PlotSubType = Records(index).PlotSubType
 					
 					Try
 						ReportSettings.InputOK = Records(index).InputOK > 0
@@ -662,7 +662,7 @@ Partial Public NotInheritable Class PanelFrm
 						If Not (FormName21.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
-							Records(index).FilespecArray(0) = FormName21.Frm.InString
+							Records(index).FilespecArray(0) = FormName21.ContourInput.InString
 						End If
 					Catch
 					End Try
@@ -672,46 +672,46 @@ Partial Public NotInheritable Class PanelFrm
 				Case 79
 					
 					Cursor.Current = Cursors.WaitCursor
-					KaplanMeierFrm.Frm.SPL.GraphicsInitType = 1
-					KaplanMeierFrm.Frm.InString = Records(index).FilespecArray(0)
-					KaplanMeierFrm.Plot.PlotType = Records(index).PlotSubType
+					KMPlotFrm.KMInParms.SpInParms.GraphicsInitType = 1
+					KMPlotFrm.KMInParms.InString = Records(index).FilespecArray(0)
+					KMPlotFrm.KMPlot.PlotType = Records(index).PlotSubType
 					Try
 						ReportSettings.InputOK = Records(index).InputOK > 0
 						If ReportSettings.InputOK Then ReportSettings.CheckListboxVal = Records(Records(index).InputOK).FilespecArray(0)
 						' Open dialog
 						Dim rv As DialogResult
-						rv = KaplanMeierFrm.ShowDialog()
+						rv = KMPlotFrm.ShowDialog()
 						' If user clicked OK, Save Cancel setting
-						If Not (KaplanMeierFrm.Cancelled) Then
+						If Not (KMPlotFrm.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
-							Records(index).FilespecArray(0) = KaplanMeierFrm.Frm.InString
+							Records(index).FilespecArray(0) = KMPlotFrm.KMInParms.InString
 						End If
 					Catch
 					End Try
-					KaplanMeierFrm.Dispose()
+					KMPlotFrm.Dispose()
 					
 				Case 85
 					
 					Cursor.Current = Cursors.WaitCursor
-					QCChartFrm.Frm.SPL.GraphicsInitType = 1
-					QCChartFrm.Frm.InString = Records(index).FilespecArray(0)
-					QCChartFrm.Plot.PlotType = Records(index).PlotSubType
+					QCPlotFrm.InFm.SPL.GraphicsInitType = 1
+					QCPlotFrm.InFm.InString = Records(index).FilespecArray(0)
+					QCPlotFrm.LineData.PlotType = Records(index).PlotSubType
 					Try
 						ReportSettings.InputOK = Records(index).InputOK > 0
 						If ReportSettings.InputOK Then ReportSettings.CheckListboxVal = Records(Records(index).InputOK).FilespecArray(0)
 						' Open dialog
 						Dim rv As DialogResult
-						rv = QCChartFrm.ShowDialog()
+						rv = QCPlotFrm.ShowDialog()
 						' If user clicked OK, Save Cancel setting
-						If Not (QCChartFrm.Cancelled) Then
+						If Not (QCPlotFrm.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
-							Records(index).FilespecArray(0) = QCChartFrm.Frm.InString
+							Records(index).FilespecArray(0) = QCPlotFrm.InFm.InString
 						End If
 					Catch
 					End Try
-					QCChartFrm.Dispose()
+					QCPlotFrm.Dispose()
 			End Select
 		End If
 	End Sub
