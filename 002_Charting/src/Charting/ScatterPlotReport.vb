@@ -145,17 +145,17 @@ Namespace Charting
                     plotForm = AppContext.ChartFormFactory.GetScatterPlot3DFrm()
                     ' The editor works on a clone of SPIn, so the GraphicsInitType set next
                     ' applies to its copy.
-                    plotForm.XYZ.SPL = CType(SPIn.Clone, ChartStructures.SpInParmsType)
-                    plotForm.XYZ.SPL.GraphicsInitType = 2
-                    plotForm.XYZ.InString = InString
+                    plotForm.Frm.SPL = CType(SPIn.Clone, ChartStructures.SpInParmsType)
+                    plotForm.Frm.SPL.GraphicsInitType = 2
+                    plotForm.Frm.InString = InString
                     ' Array Clone is shallow, so the editor gets its own array, but any
                     ' reference-type elements are shared with XYData.
-                    plotForm.XYZ.XYZData = CType(XYData.Clone, ChartStructures.PlotArrayType())
+                    plotForm.Frm.XYData = CType(XYData.Clone, ChartStructures.PlotArrayType())
                     Response = AppContext.ChartFormFactory.GetScatterPlot3DFrm().ShowDialog()
-                    ' The edited text is copied back only when the form reports it was not closed;
+                    ' The edited text is copied back only when the form was not cancelled;
                     ' otherwise the caller keeps its InString unchanged.
-                    If Not AppContext.ChartFormFactory.GetScatterPlot3DFrm().IsClosed Then
-                        InString = plotForm.XYZ.InString
+                    If Not AppContext.ChartFormFactory.GetScatterPlot3DFrm().Cancelled Then
+                        InString = plotForm.Frm.InString
                     End If
 
                     ' A form shown with ShowDialog is not disposed when it closes, so it is
