@@ -74,4 +74,15 @@ Public Class ParetoFrm
     Friend Frm As ChartStructures.ScatterPlotInType
 End Class
 
+''' <summary>
+''' The dialog of a forest plot (procedure 84), drawn as the meta-analysis scatter chart
+''' (MetaPlotBuilder): FormType is the variant, Plot the chart's settings.
+''' </summary>
+Public Class ForestPlotFrm
+    Inherits ChartFormatDialog
+    Friend FormType As Enums._FormType
+    Friend Frm As ChartStructures.ScatterPlotInType
+    Friend Plot As ChartStructures.ScatterPlotType
+End Class
+
 End Namespace
