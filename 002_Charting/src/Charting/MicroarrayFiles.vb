@@ -2,9 +2,17 @@ Namespace Charting
 ''' <summary>The records of a microarray map file and of a list of spot ids mapped onto it.</summary>
 Module MicroarrayFiles
 
-    ''' <summary>One spot of a map file: its id.</summary>
+    ''' <summary>
+    ''' One spot of a map file: its id and values (X); as a row of a spot analysis
+    ''' (RegressionModule.ReadSpotFiles), the worksheet row (obsIndex), its data file and the values
+    ''' of the selected spots (predictedSums, 1-based).
+    ''' </summary>
     Public Structure SpotRecord
         Public Id As String
+        Public X() As Double
+        Public obsIndex As Integer
+        Public FileName As String
+        Public predictedSums() As Double
     End Structure
 
     ''' <summary>A map file: its name and its spots (1-based).</summary>

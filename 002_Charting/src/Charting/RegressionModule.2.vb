@@ -21,30 +21,30 @@ Partial Module RegressionModule
             With Vars(0)
                 ab.FileOut(ab.NumberOfLevels) = StringTable2.GetText(1021024)
                 FormatHelpers.AppendSuffix(Initials(1), StringTable2.GetText(313260))
-                .NumberOfFiles = LineParser.GetColumnCount(Initials(1), StringTable2.GetText(175664), .FilePattern)
-                RulerReport2.SortString(1, .NumberOfFiles, .FilePattern)
+                .NumSpots = LineParser.GetColumnCount(Initials(1), StringTable2.GetText(175664), .spotIdTable)
+                RulerReport2.SortString(1, .NumSpots, .spotIdTable)
             End With
             SpotProcessing.ResolveSpotMapping(Vars(0), ab)
             ' Every place resolved for the title is tagged with the current level. Files left at
             ' level 0 are not selected below.
-            For Ir = 1 To Vars(0).NumberOfPlaces
-                Jt = Vars(0).Place(Ir)
-                ab.FileLevel(Jt) = ab.NumberOfLevels
+            For Ir = 1 To Vars(0).numMapped
+                Jt = Vars(0).idx2(Ir)
+                ab.M_Analysis_Level_Assign(Jt) = ab.NumberOfLevels
             Next Ir
         End If
-        ReDim ab.FindPattern(ab.NumberOfFiles)
-        ReDim SortLabels(ab.NumberOfFiles)
-        ReDim ab.Index(ab.NumberOfFiles)
+        ReDim ab.FindPattern(ab.m)
+        ReDim SortLabels(ab.m)
+        ReDim ab.Index(ab.m)
         Ib = 0
         ' FindPattern and Index are 1-based with slot 0 unused. Index starts as the identity
         ' 1..SelectedCount and is then handed to OrderMixedStrings with the matching labels.
         ' FindPattern keeps file order.
-        For Ir = 1 To ab.NumberOfFiles
-            If ab.FileLevel(Ir) > 0 Then
+        For Ir = 1 To ab.m
+            If ab.M_Analysis_Level_Assign(Ir) > 0 Then
                 Ib += 1
                 ab.FindPattern(Ib) = Ir
                 ab.Index(Ib) = Ib
-                SortLabels(Ib) = ab.Labels(Ir)
+                SortLabels(Ib) = ab.spotId(Ir)
             End If
         Next Ir
         ab.SelectedCount = Ib
@@ -66,7 +66,7 @@ Partial Module RegressionModule
         ab.Factors(1).Var.InternalType = BRAVATRO.Enums._InternalType.Text
         Dim MissingPattern As Boolean, No As Int32, LastRow As Int32, Ir As Int32
         Dim JJ() As Double
-        LastRow = ExportHelpers.FindLastFilledRow(ab.Factors(1).Var.VarNo, ExportHelpers.GetSheetIndex())
+        LastRow = ExportHelpers.FindLastFilledRow(ab.Factors(1).Var.VarNo, ExportHelpers.GetLastDataRow())
         ReDim Spots(LastRow)
         ReDim JJ(ab.SelectedCount)
         AL.NumberOfRowsX = ab.SelectedCount

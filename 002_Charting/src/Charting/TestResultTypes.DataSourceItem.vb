@@ -38,6 +38,19 @@ Partial Module TestResultTypes
         Public saveFactor As StatisticalTypes.FactorType
         Public saveIds As Integer
         Public idFactor As StatisticalTypes.FactorType
+        ' The file list of a spot analysis (RegressionModule.InitializeFileList, ReadSpotFiles): the
+        ' levels named (NumberOfLevels, NumberOfGroups, their output names FileOut and columns OutVar),
+        ' the selected spots in map order (FindPattern, 1..SelectedCount) with their label order
+        ' (Index), the message when none is selected, and the column of data file names (Factors).
+        Public NumberOfLevels As Integer
+        Public NumberOfGroups As Integer
+        Public FileOut() As String
+        Public OutVar() As Integer
+        Public FindPattern() As Integer
+        Public Index() As Integer
+        Public SelectedCount As Integer
+        Public ErrorMessage As String
+        Public Factors() As StatisticalTypes.FactorType
     End Structure
 
 End Module
