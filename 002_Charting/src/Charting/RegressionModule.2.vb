@@ -213,10 +213,10 @@ Partial Module RegressionModule
         Dim YVal As Double
         For X1 = 1 To AL.RowLast
             For It = 1 To gI
-                YVal = MultivariateRoutines.MultipleY(AL, It, Spots(X1).predictedSums, Sims, Dists, Depend)
+                YVal = MultivariateRoutines.ComputeComponentScore(AL, It, Spots(X1).predictedSums, Sims, Dists, Depend)
                 ' obsIndex sends each value back to the worksheet row its file came from, not to
                 ' the record's position in Spots.
-                Call ExportHelpers.SimplexStore(YVal, 1, It, Spots(X1).obsIndex, Info, Sims2)
+                Call ExportHelpers.StoreResultValue(YVal, 1, It, Spots(X1).obsIndex, Info, Sims2)
             Next It
         Next X1
     End Sub
