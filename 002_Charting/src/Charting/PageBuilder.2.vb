@@ -154,17 +154,17 @@ Partial Friend NotInheritable Class PageBuilder
 
 
         'Get Norm-Test
-        If PlotSeriesList( 0 ).Options.Active Then
+        If PlotSeriesList( 0 ).Bootstrap.Active Then
             ' The bootstrap works on the differences: their statistics and a 1-based copy of
             ' ValuesA, with slot 0 left unused.
-            PlotSeriesList( 0 ).FirstSample = CombinedSample
+            PlotSeriesList( 0 ).Descriptive_1 = CombinedSample
             With PlotSeriesList( 0 )
-                ReDim .PlotYValues( CInt( FirstSample.N ) )
+                ReDim .Observations1( CInt( FirstSample.N ) )
                 For LoopIndex = CInt( 1 ) To CInt( FirstSample.N )
-                    PlotSeriesList( 0 ).PlotYValues( LoopIndex ) = ValuesA( LoopIndex )
+                    PlotSeriesList( 0 ).Observations1( LoopIndex ) = ValuesA( LoopIndex )
                 Next LoopIndex
             End With
-            ' Must come after the copy above, which fills PlotYValues for this series.
+            ' Must come after the copy above, which fills Observations1 for this series.
             BootstrapLimits.RunBootstrapAnalysisLegacy( PlotSeriesList( 0 ), Panel )
         End If
 

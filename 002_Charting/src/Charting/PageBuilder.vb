@@ -182,7 +182,7 @@ Partial Friend NotInheritable Class PageBuilder
       BootstrapLimits.ResetMean(FirstSample)
       BootstrapLimits.ResetMean(SecondSample)
       BootstrapLimits.ResetMean(CombinedSample)
-      BootstrapLimits.ResetConfidence(ConfidenceOptions)
+      BootstrapLimits.ResetInterval(ConfidenceOptions)
 
       For _currentRow = _firstRow To _lastRow
          ' Progress is posted on rows that are multiples of 1000, and also on row 0 when the range
