@@ -1,10 +1,9 @@
 Namespace Charting
 Partial Module ChartStructures
 
-    ''' <summary>Format settings of a multi-plot panel (as SPSubsType is per scatter plot): Fmt, when set, is the number format used.</summary>
-    Public Structure MDPlotFtype
-        Public Fmt As String
-    End Structure
+    ''' <summary>The format settings of a multi-plot panel (ProbPlotSettings and ScatterPlotReport hold one; none of its members is read yet).</summary>
+    Public Class MDPlotFtype
+    End Class
 
 End Module
 End Namespace
