@@ -79,7 +79,8 @@ Partial Public Class PanelFrm
         NumFields = count
         ReDim Field(count)
         ReDim Records(count)
-        NumTabs = 0
+        ' A panel has at least its first tab, also when its layout gives no items.
+        NumTabs = 1
         For k As Integer = 1 To count
             Field(k) = items.GetValue(k)
             With Records(k)

@@ -127,7 +127,15 @@ Partial Module PlotData
         Public NumericValue As Integer
         Public NumRows As Integer
         Public Position As Integer
-        Public ProcFileName As String
+        ''' <summary>The record's label text (Notes), as ParseVersionSuffix reads it.</summary>
+        Public Property ProcFileName As String
+            Get
+                Return Notes
+            End Get
+            Set(value As String)
+                Notes = value
+            End Set
+        End Property
         Public ProcId As Integer
         Public PType As Integer
         Public RefCapacity As Integer
@@ -625,15 +633,31 @@ Partial Module PlotData
     End Structure
 
     ''' <summary>
-    ''' A procedure file label: its file name and numbers, the option label and its bold flag.
+    ''' A procedure file label: its file name and numbers. ParseVersionSuffix sets the name, stripped
+    ''' of its suffix, and AddContextNum (-1 for the 200 codes); a panel label reads the same two as
+    ''' its option label and bold flag.
     ''' </summary>
     <Serializable()> _
     Public Structure LabelInfo
         Public ProcFileName As String
         Public AddContextNum As Integer
         Public FileSubNum As Integer
-        Public OptionLabel As String
-        Public BoldFlag As Integer
+        Public Property OptionLabel As String
+            Get
+                Return ProcFileName
+            End Get
+            Set(value As String)
+                ProcFileName = value
+            End Set
+        End Property
+        Public Property BoldFlag As Integer
+            Get
+                Return AddContextNum
+            End Get
+            Set(value As Integer)
+                AddContextNum = value
+            End Set
+        End Property
     End Structure
 
 End Module
