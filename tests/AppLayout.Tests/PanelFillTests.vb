@@ -39,4 +39,30 @@ Public Class PanelFillTests
         Assert.True(panel.Visible)
         panel.Dispose()
     End Sub
+    <Fact>
+    Public Sub PanelSavedWithItsValuesIsListedAmongItsRecentFilesAndReadsBack()
+        Dim panel As BRAVATRO.PanelFrm = OpenPanel(134)
+        ' The recent-file count's default is a hidden string: the settings file holds the entry.
+        IniFile.WriteKey(IniFile.IniSections.MRU, ResourceStrings.Lookup(319988) & 134, ResourceStrings.Lookup(319997), "0", False)
+        panel.Textbox1(21).Text = "3"
+        panel.ValidateChildren(ValidationConstraints.None)
+        Dim n As Integer = panel.NumFields, items(n) As SharedTypes.PanelObjType
+        For k As Integer = 1 To n
+            items(k) = CType(panel.Field(k), SharedTypes.PanelObjType)
+        Next
+        Dim path As String = IO.Path.GetTempFileName()
+        Dim result As Integer, mode As Integer = 0, proc As Integer = 134
+        LabelLayout.WritePanelObjects(result, mode, path, n, items, proc)
+        Assert.Equal(1, result)
+        Assert.True(panel.FileItems(1).Available)
+        Assert.Equal(path, panel.FileItems(1).ToolTipText)
+
+        ' Read back into the items and written into the panel's controls.
+        items(21).V(0) = "1"
+        LabelLayout.ReadPanelObjects(path, n, proc, items)
+        LabelLayout.UpdatePanelControls(items, n, panel)
+        IO.File.Delete(path)
+        Assert.Equal("3", panel.Textbox1(21).Text)
+        panel.Dispose()
+    End Sub
 End Class
