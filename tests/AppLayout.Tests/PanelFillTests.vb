@@ -65,4 +65,36 @@ Public Class PanelFillTests
         Assert.Equal("3", panel.Textbox1(21).Text)
         panel.Dispose()
     End Sub
+    <Fact>
+    Public Sub PanelScriptHighlightsEachFieldInTurnAndGoesBack()
+        Dim panel As BRAVATRO.PanelFrm = OpenPanel(134)
+        Dim n As Integer = panel.NumFields, items(n) As SharedTypes.PanelObjType
+        For k As Integer = 1 To n
+            items(k) = CType(panel.Field(k), SharedTypes.PanelObjType)
+        Next
+        ' Focus item 21 (a value box), then item 5 (a combo box), then halt.
+        Dim scheme As SharedTypes.ColorSchemeType
+        ReDim scheme.Steps(3)
+        scheme.Steps(1).StepType = 1 : scheme.Steps(1).Target = 21
+        scheme.Steps(2).StepType = 1 : scheme.Steps(2).Target = 5
+        scheme.Steps(3).StepType = 4
+        scheme.StepCount = 3
+        scheme.HighlightColor = Drawing.Color.Yellow
+        Dim original As Drawing.Color = panel.Textbox1(21).BackColor
+        Dim forward As Integer = 1, back As Integer = 2
+        ScriptRunner.RunPanelScript(forward, scheme, items, panel)
+        Assert.Equal(Drawing.Color.Yellow, panel.Textbox1(21).BackColor)
+        ScriptRunner.RunPanelScript(forward, scheme, items, panel)
+        Assert.Equal(original, panel.Textbox1(21).BackColor)
+        Assert.Equal(Drawing.Color.Yellow, panel.Combobox1(5).BackColor)
+        ScriptRunner.RunPanelScript(forward, scheme, items, panel)
+        Assert.Equal(1, scheme.Halted)
+        ' Back from the halt returns to the last field shown; back again to the one before it.
+        ScriptRunner.RunPanelScript(back, scheme, items, panel)
+        Assert.Equal(2, scheme.CurrentStep)
+        ScriptRunner.RunPanelScript(back, scheme, items, panel)
+        Assert.Equal(1, scheme.CurrentStep)
+        Assert.Equal(Drawing.Color.Yellow, panel.Textbox1(21).BackColor)
+        panel.Dispose()
+    End Sub
 End Class
