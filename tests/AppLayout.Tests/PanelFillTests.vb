@@ -1,0 +1,100 @@
+Imports App.Layout
+Imports System.Windows.Forms
+
+''' <summary>A procedure's panel from its layout: field captions, and a layout that gives no items.</summary>
+Public Class PanelFillTests
+    Private Shared Function OpenPanel(ByVal procId As Integer) As BRAVATRO.PanelFrm
+        IniFile.Open(IO.Path.GetTempFileName())
+        SharedState.Store = New ReportModule.ExportOptions()
+        SharedState.Store.Status = ReportModule.StatusCode.Pending
+        CatalogBuilder.Build()
+        Dim main As New PASSFrm()
+        ' The panel's Load reaches App's data window for the tab font; what it raises is kept here.
+        Dim handler As Threading.ThreadExceptionEventHandler = Sub(s, e) Return
+        AddHandler Application.ThreadException, handler
+        Try
+            main.OpenProcedure(procId)
+        Finally
+            RemoveHandler Application.ThreadException, handler
+        End Try
+        main.Dispose()
+        Return SharedState.PanelForms(procId)
+    End Function
+
+    <Fact>
+    Public Sub FieldsShowTheirCaptions()
+        Dim panel As BRAVATRO.PanelFrm = OpenPanel(134)
+        ' Item 5 (a combo box) and item 1 (a list) have their layout captions beside them.
+        Assert.Equal(ResourceStrings.Lookup(559391), panel.Label1(5).Text)
+        Assert.Equal(ResourceStrings.Lookup(667302), panel.Label1(1).Text)
+        panel.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub LayoutWithoutItemsOpensAnEmptyPanel()
+        ' Id 118 is dispatched to LayoutBuilder7, which has no branch for it.
+        Dim panel As BRAVATRO.PanelFrm = OpenPanel(118)
+        Assert.Equal(0, panel.NumFields)
+        Assert.Equal(1, panel.NumTabs)
+        Assert.True(panel.Visible)
+        panel.Dispose()
+    End Sub
+    <Fact>
+    Public Sub PanelSavedWithItsValuesIsListedAmongItsRecentFilesAndReadsBack()
+        Dim panel As BRAVATRO.PanelFrm = OpenPanel(134)
+        ' The recent-file count's default is a hidden string: the settings file holds the entry.
+        IniFile.WriteKey(IniFile.IniSections.MRU, ResourceStrings.Lookup(319988) & 134, ResourceStrings.Lookup(319997), "0", False)
+        panel.Textbox1(21).Text = "3"
+        panel.ValidateChildren(ValidationConstraints.None)
+        Dim n As Integer = panel.NumFields, items(n) As SharedTypes.PanelObjType
+        For k As Integer = 1 To n
+            items(k) = CType(panel.Field(k), SharedTypes.PanelObjType)
+        Next
+        Dim path As String = IO.Path.GetTempFileName()
+        Dim result As Integer, mode As Integer = 0, proc As Integer = 134
+        LabelLayout.WritePanelObjects(result, mode, path, n, items, proc)
+        Assert.Equal(1, result)
+        Assert.True(panel.FileItems(1).Available)
+        Assert.Equal(path, panel.FileItems(1).ToolTipText)
+
+        ' Read back into the items and written into the panel's controls.
+        items(21).V(0) = "1"
+        LabelLayout.ReadPanelObjects(path, n, proc, items)
+        LabelLayout.UpdatePanelControls(items, n, panel)
+        IO.File.Delete(path)
+        Assert.Equal("3", panel.Textbox1(21).Text)
+        panel.Dispose()
+    End Sub
+    <Fact>
+    Public Sub PanelScriptHighlightsEachFieldInTurnAndGoesBack()
+        Dim panel As BRAVATRO.PanelFrm = OpenPanel(134)
+        Dim n As Integer = panel.NumFields, items(n) As SharedTypes.PanelObjType
+        For k As Integer = 1 To n
+            items(k) = CType(panel.Field(k), SharedTypes.PanelObjType)
+        Next
+        ' Focus item 21 (a value box), then item 5 (a combo box), then halt.
+        Dim scheme As SharedTypes.ColorSchemeType
+        ReDim scheme.Steps(3)
+        scheme.Steps(1).StepType = 1 : scheme.Steps(1).Target = 21
+        scheme.Steps(2).StepType = 1 : scheme.Steps(2).Target = 5
+        scheme.Steps(3).StepType = 4
+        scheme.StepCount = 3
+        scheme.HighlightColor = Drawing.Color.Yellow
+        Dim original As Drawing.Color = panel.Textbox1(21).BackColor
+        Dim forward As Integer = 1, back As Integer = 2
+        ScriptRunner.RunPanelScript(forward, scheme, items, panel)
+        Assert.Equal(Drawing.Color.Yellow, panel.Textbox1(21).BackColor)
+        ScriptRunner.RunPanelScript(forward, scheme, items, panel)
+        Assert.Equal(original, panel.Textbox1(21).BackColor)
+        Assert.Equal(Drawing.Color.Yellow, panel.Combobox1(5).BackColor)
+        ScriptRunner.RunPanelScript(forward, scheme, items, panel)
+        Assert.Equal(1, scheme.Halted)
+        ' Back from the halt returns to the last field shown; back again to the one before it.
+        ScriptRunner.RunPanelScript(back, scheme, items, panel)
+        Assert.Equal(2, scheme.CurrentStep)
+        ScriptRunner.RunPanelScript(back, scheme, items, panel)
+        Assert.Equal(1, scheme.CurrentStep)
+        Assert.Equal(Drawing.Color.Yellow, panel.Textbox1(21).BackColor)
+        panel.Dispose()
+    End Sub
+End Class
