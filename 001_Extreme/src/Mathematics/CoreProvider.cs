@@ -44,9 +44,12 @@ namespace Extreme.Mathematics {
 
         /// <summary>
         /// Returns the implementations added to the provider followed by those it creates.
+        /// The FFT provider is asked for only when T can hold one: creating it checks the licence,
+        /// which the other features don't.
         /// </summary>
         public override System.Collections.Generic.IEnumerable<T> GetAllImplementations<T>() {
-            object[] created = { LinearAlgebraOperations, DecompositionOperations, ArrayFunctions, SparseBlas, Fft };
+            object[] created = { LinearAlgebraOperations, DecompositionOperations, ArrayFunctions, SparseBlas,
+                typeof(T).IsAssignableFrom(typeof(FftProvider)) ? Fft : null };
             return System.Linq.Enumerable.Concat(base.GetAllImplementations<T>(), System.Linq.Enumerable.OfType<T>(created));
         }
     }

@@ -15,6 +15,10 @@ namespace Extreme.Mathematics
         private readonly DecompositionOperations<double, DoubleComplex> decompositionOperations = new ManagedLapack();
         private readonly IVectorFunctions<double> arrayFunctions = new ManagedArrayFunctions(false);
         private readonly SparseLinearAlgebraOperations<double, DoubleComplex> sparseBlas = new ManagedSparseLinearAlgebraOperations();
+        /// <summary>
+        /// Created on first use: the FFT provider checks the licence when it is constructed.
+        /// </summary>
+        private FftProvider fft;
 
         public override LinearAlgebraOperations<double, DoubleComplex> LinearAlgebraOperations
         {
@@ -36,12 +40,13 @@ namespace Extreme.Mathematics
             get { return sparseBlas; }
         }
 
-        /// <summary>
-        /// No Fourier transform provider is implemented in managed code; this is null.
-        /// </summary>
         public override FftProvider Fft
         {
-            get { return null; }
+            get
+            {
+                if (fft == null) fft = new ManagedFftProvider();
+                return fft;
+            }
         }
     }
 }
