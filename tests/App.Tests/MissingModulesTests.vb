@@ -23,4 +23,19 @@ Public Class MissingModulesTests
         Assert.Equal(slope, reg.Group(1).Beta(1), 9)
         Assert.Equal(4.0 / 3.0 - slope, reg.Group(1).Beta(0), 9)
     End Sub
+
+    <Fact>
+    Public Sub MomentSkewnessAndKurtosisOfASmallSample()
+        ' 1, 2, 3, 10: mean 4, deviations -3, -2, -1, 6; m2 = 50/4, m3 = 180/4, m4 = 1394/4, so
+        ' sqrt(b1) = 45 / 12.5^1.5 = 1.018233 and b2 = 348.5 / 156.25 = 2.23040. n = 4 is too small
+        ' for the z scores, which stay unset.
+        Dim test As New NormalityTests.NormTestType
+        MomentsCalculator.InitNormTest(test)
+        Dim sums() As Double = {0, 0, 50, 180, 1394}
+        Dim moments() As Double = {0, 0, 12.5, 45, 348.5}
+        MomentsCalculator.ComputeMomentTest(4.0, sums, moments, test)
+        Assert.Equal(45.0 / 12.5 ^ 1.5, test.SqrtB1, 9)
+        Assert.Equal(2.2304, test.B2Statistic, 9)
+        Assert.Equal(-1.7E+308, test.SqrtB1ZScore)
+    End Sub
 End Class
