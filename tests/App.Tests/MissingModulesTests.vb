@@ -38,4 +38,28 @@ Public Class MissingModulesTests
         Assert.Equal(2.2304, test.B2Statistic, 9)
         Assert.Equal(-1.7E+308, test.SqrtB1ZScore)
     End Sub
+
+    <Fact>
+    Public Sub ArimaSumOfSquaresOfAnAr1Series()
+        ' AR(1) with phi = 0.5 on 1, 2, 3: back-forecasting gives the exact sum of squares
+        ' (1 - phi^2) w1^2 + (w2 - phi w1)^2 + (w3 - phi w2)^2 = 0.75 + 2.25 + 4 = 7.
+        Dim off As Integer = 20, n As Integer = 3, total As Integer = 20 + 3 + 22
+        Dim w(total) As Double, resid() As Double = Nothing, back() As Double = Nothing, ss As Double
+        w(off + 1) = 1 : w(off + 2) = 2 : w(off + 3) = 3
+        Dim phi() As Double = {0, 0.5}, none() As Double = {0}
+        ArimaModule.ForwardBackwardPass(resid, w, back, phi, none, none, none, 1, off, n, total, 20, 1, 0, 0, 0, ss)
+        Assert.Equal(7.0, ss, 6)
+        Assert.Equal(2.0, resid(off + 3), 9)
+    End Sub
+
+    <Fact>
+    Public Sub ArimaExpandsArWithADifferenceAndGivesPsiWeights()
+        ' (1 - 0.5B)(1 - B) = 1 - 1.5B + 0.5B^2: phi* = 1.5, -0.5; psi1 = 1.5, psi2 = 1.5 * 1.5 - 0.5.
+        Dim psi() As Double = Nothing, ar() As Double = Nothing, ma() As Double = Nothing
+        Dim phi() As Double = {0, 0.5}, none() As Double = {0}
+        ArimaModule.ComputeMaPolynomial(2, 1, 0, 1, 0, 1, 0, 0, 2, 1, phi, none, none, none, psi, ar, ma)
+        Assert.Equal(1.5, ar(1), 12)
+        Assert.Equal(-0.5, ar(2), 12)
+        Assert.Equal(1.75, psi(2), 12)
+    End Sub
 End Class

@@ -1,0 +1,17 @@
+Namespace BRAVATRO
+Partial Public NotInheritable Class ARIMA11
+
+	''' <summary>
+	''' A pass of ArimaModule.ForwardBackwardPass that blew up (result -100): the fit stops with the
+	''' message of a fit that cannot go on.
+	''' </summary>
+	Private Sub HandleFitFailure()
+		ErrorMessage = Charting.StringTable2.GetText(807746)
+	End Sub
+
+	''' <summary>Same as HandleFitFailure (the estimation loop's name for it).</summary>
+	Private Sub setup_cert()
+		HandleFitFailure()
+	End Sub
+End Class
+End Namespace
