@@ -48,7 +48,7 @@ Namespace Charting
                         ' _groupCount × _currentRow calls. Both arrays are read from index 1.
                         For G = 1 To _groupCount
                             For I = 1 To _currentRow
-                                ExportPlotSeries(_groupEntries(G), _entryItems(I), groupIndex)
+                                Deming_MakePlotFile(_groupEntries(G), _entryItems(I), groupIndex)
                             Next I
                         Next G
                     End If
@@ -117,7 +117,7 @@ Namespace Charting
             End With
 
             SpInParms.OutMsg = StringTable2.GetText(888518)
-            DoseResponsePlots.ShowPlot(SpInParms, PlotArray, PageCounter, ColumnHeaders, _columnDefinitions(101).Values(0), _panelForm)
+            BootstrapModule.ShowPlotDialog(SpInParms, PlotArray, PageCounter, ColumnHeaders, _columnDefinitions(101).Values(0), _panelForm)
 
         End Sub
 
@@ -187,7 +187,7 @@ Namespace Charting
             Next G
 
             SpInParms.OutMsg = StringTable2.GetText(888616)
-            DoseResponsePlots.ShowPlot(SpInParms, PlotArray, PageCounter, ColumnHeaders, _columnDefinitions(101).Values(0), _panelForm)
+            BootstrapModule.ShowPlotDialog(SpInParms, PlotArray, PageCounter, ColumnHeaders, _columnDefinitions(101).Values(0), _panelForm)
 
         End Sub
 
