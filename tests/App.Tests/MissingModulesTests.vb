@@ -62,4 +62,17 @@ Public Class MissingModulesTests
         Assert.Equal(-0.5, ar(2), 12)
         Assert.Equal(1.75, psi(2), 12)
     End Sub
+
+    <Fact>
+    Public Sub DurbinWatsonStatisticAndItsExactProbability()
+        ' Residuals 1, -1, 0 of a mean-only fit: d = ((-2)^2 + 1^2) / 2 = 2.5. For n = 3 with an
+        ' intercept D = (z1^2 + 3 z2^2) / (z1^2 + z2^2), so P(D <= 2.5) = P(z2^2 <= 3 z1^2)
+        ' = (2 / pi) * atan(sqrt(3)) = 2/3.
+        Dim dw As New Network.MRDWType
+        Dim design(0, 3) As Double
+        Dim resid() As Double = {0, 1, -1, 0}
+        Estimator.ComputeDurbinWatson(3, 0, 0, resid, design, dw)
+        Assert.Equal(2.5, dw.P, 12)
+        Assert.Equal(2.0 / 3.0, dw.PosProb, 6)
+    End Sub
 End Class

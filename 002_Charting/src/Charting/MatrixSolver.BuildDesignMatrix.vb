@@ -41,8 +41,7 @@ Partial Module MatrixSolver
             numUsed = numUsed + 1
             For term = 1 To results.NAX
               factorIndex = results.i(term)
-              ' Xd is read one position past the factor index.
-              design(term, numUsed) = currentObs.Xd(factorIndex + 1)
+              design(term, numUsed) = currentObs.Xd(factorIndex)
             Next
           End If
         End If
@@ -72,7 +71,7 @@ Partial Module MatrixSolver
             For term = 1 To results.NAX
               factorIndex = results.i(term)
               ' This is a quasi-difference, x(t) - Rho * x(t-1). For example, 5 - 0.5 * 4 = 3.
-              diff = currentObs.Xd(factorIndex + 1) - results.CO.Rho * previousObs.Xd(factorIndex + 1)
+              diff = currentObs.Xd(factorIndex) - results.CO.Rho * previousObs.Xd(factorIndex)
               design(term, numUsed) = diff
             Next
           End If
