@@ -1,6 +1,6 @@
 Namespace Charting
 ' The Durbin-Watson design of a fitted regression: waits for the regression engine's
-' ObservationLoader (the observation rows) and Estimator (the test), which no file holds yet.
+' ObservationLoader (the observation rows), which no file holds yet.
 Partial Module MatrixSolver
   Public Sub BuildDesignMatrix(ByRef useLag As Integer, ByRef results As Network.MRType)
     Dim term As Integer
