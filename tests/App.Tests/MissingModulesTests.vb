@@ -75,4 +75,17 @@ Public Class MissingModulesTests
         Assert.Equal(2.5, dw.P, 12)
         Assert.Equal(2.0 / 3.0, dw.PosProb, 6)
     End Sub
+
+    <Fact>
+    Public Sub SignedRankAndSignTestAgainstAMedianOfZero()
+        ' 1, 2, 3, 4, -5: the ranks of |d| are 1 to 5 and only rank 5 is negative, so W+ = 10.
+        ' W+ >= 10 means W- <= 5: 10 of the 32 sign patterns ({}, 1, 2, 3, 4, 5, 1+2, 1+3, 1+4,
+        ' 2+3), 0.3125. Sign test: 4 of 5 above, P(X >= 4) = 6/32.
+        Dim w As New PassMarkovModule.WilcoxonType
+        RunTester.InitWilcoxon(w)
+        RunTester.RunWilcoxonTest(5, New Double() {0, 1, 2, 3, 4, -5}, 0.0, w, Nothing)
+        Assert.Equal(10.0, CDbl(w.SumRanks), 12)
+        Assert.Equal(10.0 / 32.0, w.ExactProb.Upper, 12)
+        Assert.Equal(6.0 / 32.0, w.BinomProb.Upper, 12)
+    End Sub
 End Class
