@@ -4,7 +4,7 @@ Partial Module RegressionModule
     ''' Builds the file selection from CurrentTitle. A blank or all-space title adds no level, so
     ''' SelectedCount ends at 0 and ErrorMessage is set.
     ''' </summary>
-    Public Sub InitializeFileList(ByRef CurrentTitle As String, ByRef ab As TestResultTypes.DataSourceItem, ByRef Vars() As MATypes.SpotSet)
+    Public Sub InitializeFileList(ByRef CurrentTitle As String, ByRef ab As TestResultTypes.DataSourceItem, ByRef Vars() As MicroarrayFiles.SpotSet)
         Dim Ib As Int32, Ir As Int32, Jt As Int32
         Dim SortLabels() As String
         Dim Initials(1) As String
@@ -21,30 +21,30 @@ Partial Module RegressionModule
             With Vars(0)
                 ab.FileOut(ab.NumberOfLevels) = StringTable2.GetText(1021024)
                 FormatHelpers.AppendSuffix(Initials(1), StringTable2.GetText(313260))
-                .NumberOfFiles = LineParser.GetColumnCount(Initials(1), StringTable2.GetText(175664), .FilePattern)
-                RulerReport2.SortString(1, .NumberOfFiles, .FilePattern)
+                .NumSpots = LineParser.GetColumnCount(Initials(1), StringTable2.GetText(175664), .spotIdTable)
+                RulerReport2.SortString(1, .NumSpots, .spotIdTable)
             End With
             SpotProcessing.ResolveSpotMapping(Vars(0), ab)
             ' Every place resolved for the title is tagged with the current level. Files left at
             ' level 0 are not selected below.
-            For Ir = 1 To Vars(0).NumberOfPlaces
-                Jt = Vars(0).Place(Ir)
-                ab.FileLevel(Jt) = ab.NumberOfLevels
+            For Ir = 1 To Vars(0).numMapped
+                Jt = Vars(0).idx2(Ir)
+                ab.M_Analysis_Level_Assign(Jt) = ab.NumberOfLevels
             Next Ir
         End If
-        ReDim ab.FindPattern(ab.NumberOfFiles)
-        ReDim SortLabels(ab.NumberOfFiles)
-        ReDim ab.Index(ab.NumberOfFiles)
+        ReDim ab.FindPattern(ab.m)
+        ReDim SortLabels(ab.m)
+        ReDim ab.Index(ab.m)
         Ib = 0
         ' FindPattern and Index are 1-based with slot 0 unused. Index starts as the identity
         ' 1..SelectedCount and is then handed to OrderMixedStrings with the matching labels.
         ' FindPattern keeps file order.
-        For Ir = 1 To ab.NumberOfFiles
-            If ab.FileLevel(Ir) > 0 Then
+        For Ir = 1 To ab.m
+            If ab.M_Analysis_Level_Assign(Ir) > 0 Then
                 Ib += 1
                 ab.FindPattern(Ib) = Ir
                 ab.Index(Ib) = Ib
-                SortLabels(Ib) = ab.Labels(Ir)
+                SortLabels(Ib) = ab.spotId(Ir)
             End If
         Next Ir
         ab.SelectedCount = Ib
@@ -60,13 +60,13 @@ Partial Module RegressionModule
     ''' Spots is sized for one record per row and cut to the kept count at the end. Slot 0 is
     ''' unused.
     ''' </summary>
-    Public Sub ReadSpotFiles(ByRef ab As TestResultTypes.DataSourceItem, ByRef AL As TestResultTypes.AnalysisState, ByRef Spots() As MATypes.SpotRecord)
+    Public Sub ReadSpotFiles(ByRef ab As TestResultTypes.DataSourceItem, ByRef AL As TestResultTypes.AnalysisState, ByRef Spots() As MicroarrayFiles.SpotRecord)
         Dim Case1 As Int32, ib As Int32, Jt As Int32
-        Dim Mfjo(0) As MATypes.MAFileType
+        Dim Mfjo(0) As MicroarrayFiles.MAFileType
         ab.Factors(1).Var.InternalType = BRAVATRO.Enums._InternalType.Text
         Dim MissingPattern As Boolean, No As Int32, LastRow As Int32, Ir As Int32
         Dim JJ() As Double
-        LastRow = ExportHelpers.FindLastFilledRow(ab.Factors(1).Var.VarNo, ExportHelpers.GetSheetIndex())
+        LastRow = ExportHelpers.FindLastFilledRow(ab.Factors(1).Var.VarNo, ExportHelpers.GetLastDataRow())
         ReDim Spots(LastRow)
         ReDim JJ(ab.SelectedCount)
         AL.NumberOfRowsX = ab.SelectedCount
@@ -122,7 +122,7 @@ Partial Module RegressionModule
     ''' 2, then D = 1, SSCP = 1·(4 - 2) = 2, and the mean becomes 3.
     ''' </summary>
     Public Sub ComputeRegressionStats(ByRef ab As TestResultTypes.DataSourceItem, ByRef AL As TestResultTypes.AnalysisState, _
-     ByRef Spots() As MATypes.SpotRecord, ByRef i As Int32, ByRef SSCP As Double(,), ByRef XSSCP As Double(,), _
+     ByRef Spots() As MicroarrayFiles.SpotRecord, ByRef i As Int32, ByRef SSCP As Double(,), ByRef XSSCP As Double(,), _
      ByRef ASSCP As Double(,), ByRef mxN() As Double, ByRef var() As Int32, _
      ByRef D1() As Double, ByRef Sum() As Double, ByRef Avg() As Double)
         Dim D As Double, D2 As Double
@@ -200,7 +200,7 @@ Partial Module RegressionModule
     ''' Info(1) is the number of outputs per row, capped at AL.DirtyNumber. A value of 0 writes
     ''' nothing.
     ''' </summary>
-    Public Sub ComputeSpotValues(ByRef AL As TestResultTypes.AnalysisState, ByRef Spots() As MATypes.SpotRecord, _
+    Public Sub ComputeSpotValues(ByRef AL As TestResultTypes.AnalysisState, ByRef Spots() As MicroarrayFiles.SpotRecord, _
         ByRef x As Double(,), ByRef Info() As Int32, ByRef Sims2 As Int32(,), ByRef Sims() As Double, ByRef Dists() As Double, ByRef Depend As Double(,))
         Dim X1 As Int32, It As Int32
         Dim gI As Int32 = Info(1)
@@ -213,10 +213,10 @@ Partial Module RegressionModule
         Dim YVal As Double
         For X1 = 1 To AL.RowLast
             For It = 1 To gI
-                YVal = MultivariateRoutines.MultipleY(AL, It, Spots(X1).predictedSums, Sims, Dists, Depend)
+                YVal = MultivariateRoutines.ComputeComponentScore(AL, It, Spots(X1).predictedSums, Sims, Dists, Depend)
                 ' obsIndex sends each value back to the worksheet row its file came from, not to
                 ' the record's position in Spots.
-                Call ExportHelpers.SimplexStore(YVal, 1, It, Spots(X1).obsIndex, Info, Sims2)
+                Call ExportHelpers.StoreResultValue(YVal, 1, It, Spots(X1).obsIndex, Info, Sims2)
             Next It
         Next X1
     End Sub
