@@ -303,7 +303,7 @@ End Sub
 
     End Sub
 
-    Private Sub DrawLineGroups(ByRef d As QCPlotLineDataType, ByRef e As QCPlotLineType, ByRef g As ChartStructures.MetaType, ByRef i As System.Drawing.Graphics)
+    Private Sub DrawLineGroups(ByRef d As QCPlotLineDataType, ByRef e As ChartStructures.LinePlotLineType, ByRef g As ChartStructures.MetaType, ByRef i As System.Drawing.Graphics)
         Dim m() As Double, n() As Double
         Try
 
@@ -354,7 +354,7 @@ End Sub
         End Try
     End Sub
 
-    Private Sub DrawBandLines(ByRef d As QCPlotLineDataType, ByRef e As QCPlotLineType, ByRef g As ChartStructures.MetaType, ByRef i As System.Drawing.Graphics, Optional ByVal j As Boolean = true)
+    Private Sub DrawBandLines(ByRef d As QCPlotLineDataType, ByRef e As ChartStructures.LinePlotLineType, ByRef g As ChartStructures.MetaType, ByRef i As System.Drawing.Graphics, Optional ByVal j As Boolean = true)
         Dim s() As Double, n() As Double, y() As Double, o() As Double
         Try
 
@@ -414,7 +414,7 @@ End Sub
         End Try
     End Sub
 
-    Private Sub DrawFillGroups(ByRef d As QCPlotLineDataType, ByRef e As QCPlotLineType, ByRef g As ChartStructures.MetaType, ByRef i As System.Drawing.Graphics)
+    Private Sub DrawFillGroups(ByRef d As QCPlotLineDataType, ByRef e As ChartStructures.LinePlotLineType, ByRef g As ChartStructures.MetaType, ByRef i As System.Drawing.Graphics)
         Dim m() As Double, n() As Double
         Try
             For j = 1 To d.NumGroups

@@ -6,7 +6,7 @@ Namespace Charting
 Partial Module AxisLayoutModule
 
     Private Sub DrawPlotLines(ByRef LineDataIN As QCPlotLineDataType,
-                              ByRef LineType As QCPlotLineType,
+                              ByRef LineType As ChartStructures.LinePlotLineType,
                               ByRef AxisDefs As ChartStructures.MetaType,
                               ByRef GObj As System.Drawing.Graphics)
 
@@ -82,7 +82,7 @@ Partial Module AxisLayoutModule
 
     Private Sub DrawFillBetween(ByRef TopLineDataIN As QCPlotLineDataType,
                            ByRef BotLineDataIN As QCPlotLineDataType,
-                           ByRef LineType As QCPlotLineType,
+                           ByRef LineType As ChartStructures.LinePlotLineType,
                            ByRef AxisDefs As ChartStructures.MetaType,
                            ByRef GObj As System.Drawing.Graphics)
 

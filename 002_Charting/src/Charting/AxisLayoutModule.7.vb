@@ -86,7 +86,7 @@ Partial Module AxisLayoutModule
             If (Not PlotLines Is Nothing) Then
                 ReDim Temp.PlotLines(PlotLines.GetUpperBound(0))
                 For I = 0 To PlotLines.GetUpperBound(0)
-                    Temp.PlotLines(I) = CType(PlotLines(I).Clone, QCPlotLineType)
+                    Temp.PlotLines(I) = CType(PlotLines(I).Clone, ChartStructures.LinePlotLineType)
                 Next I
             End If
             Temp.InControlSymbol = CType(InControlSymbol.Clone, ChartStructures.SymbolStructure)

@@ -225,7 +225,7 @@ Partial Module BoxPlotModule
         Dim ObjOrder() As Integer     'Final indexes of subordered data
         Dim Xfactor, Yfactor As Double 'XY product of length of trace indexes
 
-        Dim PlotType As PlotKind
+        Dim PlotType As BarChartRenderer.PlotKind
         '''<summary>Output plot title.</summary>
         Dim PlotTitle As String
         Dim ProcDataInputType As _ProcDataInputType    'This tells how this plot was specified

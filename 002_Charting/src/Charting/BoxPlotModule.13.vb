@@ -26,7 +26,7 @@ Partial Module BoxPlotModule
             ' Percentile plots always show the legend and LegendBP. Group entries appear only with
             ' two factors. Other plot kinds show groups, but the legend is active only with two
             ' factors.
-            If PlotType = PlotKind.percentile Then
+            If PlotType = BarChartRenderer.PlotKind.percentile Then
                 Legend.ShowGroups = If(NumFactors = 1, 0, 1)
                 Legend.Active = 1
                 LegendBP.Active = 1
@@ -86,19 +86,19 @@ Partial Module BoxPlotModule
             ErrBar.ShowErrorBar = 0
             PTile.ShowPercentilePlot = 0
             Select Case PlotType
-                Case PlotKind.boxplot
+                Case BarChartRenderer.PlotKind.boxplot
                     Box.ShowBoxPlot = 1
-                Case PlotKind.density
+                Case BarChartRenderer.PlotKind.density
                     Density.ShowDensity = 1
-                Case PlotKind.dotplot
+                Case BarChartRenderer.PlotKind.dotplot
                     Box.ShowDotPlot = 1
-                Case PlotKind.errorbar
+                Case BarChartRenderer.PlotKind.errorbar
                     ErrBar.ShowErrorBar = 1
-                Case PlotKind.hidensity
+                Case BarChartRenderer.PlotKind.hidensity
                     HP.Active = 1
-                Case PlotKind.percentile
+                Case BarChartRenderer.PlotKind.percentile
                     PTile.ShowPercentilePlot = 1
-                Case PlotKind.dscross
+                Case BarChartRenderer.PlotKind.dscross
                     Box.ShowBoxPlot = 1
                     Density.ShowDensity = 1
             End Select
@@ -109,7 +109,7 @@ Partial Module BoxPlotModule
                 Case 1
                     GapSubgroup = 0
                     Select Case PlotType
-                        Case PlotKind.dotplot
+                        Case BarChartRenderer.PlotKind.dotplot
                             GapGroup = 0
                         Case Else
                             GapGroup = 40
@@ -533,7 +533,7 @@ Partial Module BoxPlotModule
             ' For error bars the caption gets a suffix. Raw input also gets a prefix, giving
             ' prefix + t + suffix, while summary input gives t + suffix.
             Dim t As String = StringTable2.GetText(339243)
-            If PlotType = PlotKind.errorbar Then
+            If PlotType = BarChartRenderer.PlotKind.errorbar Then
                 If ProcDataInputType = _ProcDataInputType.Summary Then
                     t = t & StringTable2.GetText(532491)
                 Else

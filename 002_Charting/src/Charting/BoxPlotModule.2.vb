@@ -411,7 +411,7 @@ Namespace Charting
                     End If
 
                     'If the graph is an error bar graph set up as group 3 variable
-                    If e.PlotType = PlotKind.ContGroupOther Then
+                    If e.PlotType = BarChartRenderer.PlotKind.ContGroupOther Then
                         BuildErrorBarLabel(CType(d.SPL.ProcDataInputType, _ProcDataInputType), CType(d.SPL.YErrorInputType, _UserErrorInputType), e.ErrBar, CType(d.SPL.GraphicsInitType, _GraphicsInitType), d.SPL.Labels)
                     End If
 

@@ -259,9 +259,9 @@ Partial Module BoxPlotModule
         Dim i As Integer, PMax As Double, PMin As Double, bOut As Boolean, iBox As Integer
         Dim bI1 As Integer, bI2 As Integer, bI3 As Integer
         Select Case B.PlotType
-            Case PlotKind.bptBox, PlotKind.bptBoxOutliers
+            Case BarChartRenderer.PlotKind.bptBox, BarChartRenderer.PlotKind.bptBoxOutliers
                 'added B.Box.ShowBoxPlot check below 7/9/10
-                If B.PlotType = PlotKind.bptBoxOutliers AndAlso B.Box.ShowBoxPlot = 0 Then Exit Sub
+                If B.PlotType = BarChartRenderer.PlotKind.bptBoxOutliers AndAlso B.Box.ShowBoxPlot = 0 Then Exit Sub
                 ' These start values are replaced by the first box. With no groups, PMax and PMin
                 ' keep them, and Max and Min stay unchanged.
                 PMax = -1.7E+308
@@ -349,9 +349,9 @@ Partial Module BoxPlotModule
     Private Sub ExtendRangeForErrorBars(ByRef Max As Double, ByRef Min As Double, ByRef B As BoxPlotStructure, ByRef PY As Double(), ByRef iUse As Integer())
         Dim PMax As Double, PMin As Double, bI1 As Integer, bI2 As Integer, iBox As Integer
         Select Case B.PlotType
-            Case PlotKind.bptBar, PlotKind.bptBoxOutliers
+            Case BarChartRenderer.PlotKind.bptBar, BarChartRenderer.PlotKind.bptBoxOutliers
                 'added B.ErrBar.ShowErrorBar check below 7/9/10
-                If B.PlotType = PlotKind.bptBoxOutliers AndAlso B.ErrBar.ShowErrorBar = 0 Then Exit Sub
+                If B.PlotType = BarChartRenderer.PlotKind.bptBoxOutliers AndAlso B.ErrBar.ShowErrorBar = 0 Then Exit Sub
                 PMax = -1.7E+308
                 PMin = 1.7E+308
                 ' With Option Strict Off the comparison becomes -1 or 0, so the And keeps
@@ -379,7 +379,7 @@ Partial Module BoxPlotModule
     Private Sub ExtendRangeForMeans(ByRef Max As Double, ByRef Min As Double, ByRef B As BoxPlotStructure, ByRef PX As Double(), ByRef PY As Double(), ByRef PErrY As Double(), ByRef iPY As Integer())
         Dim PMax As Double, PMin As Double, bI1 As Integer, bI2 As Integer, iBox As Integer
         Select Case B.PlotType
-            Case PlotKind.bptBar
+            Case BarChartRenderer.PlotKind.bptBar
                 PMax = -1.7E+308
                 PMin = 1.7E+308
                 For bI1 = 1 To B.BD.NumGrp1s 'Group 1 factor - X

@@ -12,25 +12,25 @@ Partial Module BoxPlotModule
         Friend Sub SetPlotTypeAndFactors()
             Select Case Formtype
                 Case _FormType.ComboFrm1, _FormType.ComboFrm2
-                    PlotType = PlotKind.ComboPt
+                    PlotType = BarChartRenderer.PlotKind.ComboPt
                     PlotTitle = StringTable2.GetText(532523)
                 Case _FormType.BoxPlotFrm1, _FormType.BoxPlotFrm2
-                    PlotType = PlotKind.BoxPt
+                    PlotType = BarChartRenderer.PlotKind.BoxPt
                     PlotTitle = StringTable2.GetText(38951)
                 Case _FormType.ErrorBarFrm1, _FormType.ErrorBarFrm2
-                    PlotType = PlotKind.ErrBarPt
+                    PlotType = BarChartRenderer.PlotKind.ErrBarPt
                     PlotTitle = StringTable2.GetText(94568)
                 Case _FormType.DensityPlotFrm1, _FormType.DensityPlotFrm2
-                    PlotType = PlotKind.DensityPt
+                    PlotType = BarChartRenderer.PlotKind.DensityPt
                     PlotTitle = StringTable2.GetText(94599)
                 Case _FormType.DotPlotFrm1, _FormType.DotPlotFrm2
-                    PlotType = PlotKind.DotPt
+                    PlotType = BarChartRenderer.PlotKind.DotPt
                     PlotTitle = StringTable2.GetText(39093)
                 Case _FormType.HistogramFrm1, _FormType.HistogramFrm2
-                    PlotType = PlotKind.HistPt
+                    PlotType = BarChartRenderer.PlotKind.HistPt
                     PlotTitle = StringTable2.GetText(39110)
                 Case _FormType.PercentileFrm1, _FormType.PercentileFrm2
-                    PlotType = PlotKind.PctlPt
+                    PlotType = BarChartRenderer.PlotKind.PctlPt
                     PlotTitle = StringTable2.GetText(94537)
             End Select
 
@@ -67,17 +67,17 @@ Partial Module BoxPlotModule
                     Case 10 'Percentile
                         ' Codes 10 to 15 are shown only for their own plot kind or for the
                         ' combined plot. Every other code is always kept.
-                        a = (PlotType = PlotKind.PctlPt) Or (PlotType = PlotKind.ComboPt)
+                        a = (PlotType = BarChartRenderer.PlotKind.PctlPt) Or (PlotType = BarChartRenderer.PlotKind.ComboPt)
                     Case 11 'Box Plot
-                        a = (PlotType = PlotKind.BoxPt Or (PlotType = PlotKind.ComboPt))
+                        a = (PlotType = BarChartRenderer.PlotKind.BoxPt Or (PlotType = BarChartRenderer.PlotKind.ComboPt))
                     Case 12 'Density
-                        a = (PlotType = PlotKind.DensityPt) Or (PlotType = PlotKind.ComboPt)
+                        a = (PlotType = BarChartRenderer.PlotKind.DensityPt) Or (PlotType = BarChartRenderer.PlotKind.ComboPt)
                     Case 13 'Dot Plot
-                        a = (PlotType = PlotKind.DotPt) Or (PlotType = PlotKind.ComboPt)
+                        a = (PlotType = BarChartRenderer.PlotKind.DotPt) Or (PlotType = BarChartRenderer.PlotKind.ComboPt)
                     Case 14 'ErrorBar
-                        a = (PlotType = PlotKind.ErrBarPt) Or (PlotType = PlotKind.ComboPt)
+                        a = (PlotType = BarChartRenderer.PlotKind.ErrBarPt) Or (PlotType = BarChartRenderer.PlotKind.ComboPt)
                     Case 15 'Histogram
-                        a = (PlotType = PlotKind.HistPt) Or (PlotType = PlotKind.ComboPt)
+                        a = (PlotType = BarChartRenderer.PlotKind.HistPt) Or (PlotType = BarChartRenderer.PlotKind.ComboPt)
                     Case 16
                         a = True
                     Case 17

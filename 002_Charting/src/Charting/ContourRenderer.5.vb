@@ -568,14 +568,14 @@ Partial Module ContourRenderer
 
                 If startRec = 0 Then  ' If the record is non-empty and a record hasn't been chosen yet.
 
-                    If NearlyEqual(startX, lines.Items(recIdx).X(1)) = True And NearlyEqual(startY, lines.Items(recIdx).Y(1)) = True Then
+                    If NearlyEqual(startX, lines.Items(recIdx).XCoordP(1)) = True And NearlyEqual(startY, lines.Items(recIdx).YCoordP(1)) = True Then
 
                         ' (startX,startY) = Beginning of the Record
                         ' (endX,endY) is to be added to the beginning of current record
                         startSide = EdgeKind.Head
                         startRec = recIdx
 
-                    ElseIf NearlyEqual(startX, lines.Items(recIdx).X(lines.Items(recIdx).PointCount)) = True And NearlyEqual(startY, lines.Items(recIdx).Y(lines.Items(recIdx).PointCount)) = True Then
+                    ElseIf NearlyEqual(startX, lines.Items(recIdx).XCoordP(lines.Items(recIdx).NumCoords)) = True And NearlyEqual(startY, lines.Items(recIdx).YCoordP(lines.Items(recIdx).NumCoords)) = True Then
 
                         ' (startX,startY) = End of the Record
                         ' (endX,endY) is to be added to the End of the current record
@@ -588,14 +588,14 @@ Partial Module ContourRenderer
 
                 If endRec = 0 Then
 
-                    If NearlyEqual(endX, lines.Items(recIdx).X(1)) = True And NearlyEqual(endY, lines.Items(recIdx).Y(1)) = True Then
+                    If NearlyEqual(endX, lines.Items(recIdx).XCoordP(1)) = True And NearlyEqual(endY, lines.Items(recIdx).YCoordP(1)) = True Then
 
                         ' (endX,endY) = Beginning of the Record
                         ' (startX,startY) is to be added to the beginning of current record
                         endSide = EdgeKind.Head
                         endRec = recIdx
 
-                    ElseIf NearlyEqual(endX, lines.Items(recIdx).X(lines.Items(recIdx).PointCount)) = True And NearlyEqual(endY, lines.Items(recIdx).Y(lines.Items(recIdx).PointCount)) = True Then
+                    ElseIf NearlyEqual(endX, lines.Items(recIdx).XCoordP(lines.Items(recIdx).NumCoords)) = True And NearlyEqual(endY, lines.Items(recIdx).YCoordP(lines.Items(recIdx).NumCoords)) = True Then
                         ' (endX,endY) = End of the Record
                         ' (startX,startY) is to be added to the End of the current record
 
@@ -622,18 +622,18 @@ Partial Module ContourRenderer
 
             ' Record created - both vertices are added to its end, in order.
 
-            Call AppendContourPoint(EdgeKind.Tail, startX, startY, lines.Items(lines.Header).PointCount, lines.Items(lines.Header).X, lines.Items(lines.Header).Y)
-            Call AppendContourPoint(EdgeKind.Tail, endX, endY, lines.Items(lines.Header).PointCount, lines.Items(lines.Header).X, lines.Items(lines.Header).Y)
+            Call AppendContourPoint(EdgeKind.Tail, startX, startY, lines.Items(lines.Header).NumCoords, lines.Items(lines.Header).XCoordP, lines.Items(lines.Header).YCoordP)
+            Call AppendContourPoint(EdgeKind.Tail, endX, endY, lines.Items(lines.Header).NumCoords, lines.Items(lines.Header).XCoordP, lines.Items(lines.Header).YCoordP)
 
         ElseIf startRec > 0 And endRec = 0 Then  ' second vertex needs added only
             ' startSide tells whether the matched point is the record's head or tail, and the new
             ' point goes on that same side.
-            Call AppendContourPoint(startSide, endX, endY, lines.Items(startRec).PointCount, lines.Items(startRec).X, lines.Items(startRec).Y)
+            Call AppendContourPoint(startSide, endX, endY, lines.Items(startRec).NumCoords, lines.Items(startRec).XCoordP, lines.Items(startRec).YCoordP)
         ElseIf startRec = 0 And endRec > 0 Then   ' first vertex needs added only
-            Call AppendContourPoint(endSide, startX, startY, lines.Items(endRec).PointCount, lines.Items(endRec).X, lines.Items(endRec).Y)
+            Call AppendContourPoint(endSide, startX, startY, lines.Items(endRec).NumCoords, lines.Items(endRec).XCoordP, lines.Items(endRec).YCoordP)
         ElseIf startRec > 0 And endRec > 0 Then  ' both vertices belong to existing records
             If startRec = endRec Then    ' the vertices are the start and end of the same record
-                lines.Items(startRec).IsEmpty = True
+                lines.Items(startRec).IsClosed = True
             Else ' the vertices adjoin two separate records
                 ' The matched sides are passed along so MergeLines knows which ends of the two
                 ' records meet.

@@ -122,7 +122,7 @@ Partial Module AxisLayoutModule
         Public ExtraSymbols As ChartStructures.SymbolGroupsStructure
         'Some new fields specifically for QC Charts
         Public NumPlotLines As Integer
-        Public PlotLines() As QCPlotLineType
+        Public PlotLines() As ChartStructures.LinePlotLineType
         Public InControlSymbol As ChartStructures.SymbolStructure
         Public OutofControlSymbol As ChartStructures.SymbolStructure
         Public RawDataSymbol As ChartStructures.SymbolStructure
