@@ -390,10 +390,10 @@ Partial Module AxisLayoutModule
                 plot.Axis(1).Slope = plot.Meta.Slope(plot.Meta.iY)
                 If worker.CancellationPending Then Exit Sub
                 '18.START CHART IF NO SHARED AXES ARE USED.
-                Call LineRenderer.DrawAxisElement(-1, plot.Axis(0), plot.Meta, Grf)
-                Call LineRenderer.DrawAxisElement(-1, plot.Axis(1), plot.Meta, Grf)
-                Call LineRenderer.DrawAxisElement(-1, plot.Axis(2), plot.Meta, Grf)
-                Call LineRenderer.DrawAxisElement(-1, plot.Axis(3), plot.Meta, Grf)
+                Call LineRenderer.DrawAxisPart(-1, plot.Axis(0), plot.Meta, Grf)
+                Call LineRenderer.DrawAxisPart(-1, plot.Axis(1), plot.Meta, Grf)
+                Call LineRenderer.DrawAxisPart(-1, plot.Axis(2), plot.Meta, Grf)
+                Call LineRenderer.DrawAxisPart(-1, plot.Axis(3), plot.Meta, Grf)
                 '19.DRAW NECESSARY CHART ELEMENT.
                 For orderIndex = 0 To plot.NumOrderDisplayed
                     ' Cancellation is checked before every element.
@@ -414,32 +414,32 @@ Partial Module AxisLayoutModule
                             End If
                         Case 4 'AXIS LINES.
                             If plot.Axis(2).Line.Active = 1 Then
-                                Call LineRenderer.DrawAxisElement(4, plot.Axis(2), plot.Meta, Grf)
+                                Call LineRenderer.DrawAxisPart(4, plot.Axis(2), plot.Meta, Grf)
                             End If
                             If plot.Axis(3).Line.Active = 1 Then
-                                Call LineRenderer.DrawAxisElement(4, plot.Axis(3), plot.Meta, Grf)
+                                Call LineRenderer.DrawAxisPart(4, plot.Axis(3), plot.Meta, Grf)
                             End If
                         Case 6 'TICKS.
                             'TRANSFER MAJOR AND MINOR TICK LINES TO METAFILE.
                             xTicks = False
                             If plot.Axis(2).TickMajor.Active Then xTicks = True
                             If plot.Axis(2).TickMinor.Active Then xTicks = True
-                            If xTicks Then Call LineRenderer.DrawAxisElement(6, plot.Axis(2), plot.Meta, Grf)
+                            If xTicks Then Call LineRenderer.DrawAxisPart(6, plot.Axis(2), plot.Meta, Grf)
                             xTicks = False
                             If plot.Axis(3).TickMajor.Active Then xTicks = True
                             If plot.Axis(3).TickMinor.Active Then xTicks = True
-                            Call LineRenderer.DrawAxisElement(6, plot.Axis(3), plot.Meta, Grf)
+                            Call LineRenderer.DrawAxisPart(6, plot.Axis(3), plot.Meta, Grf)
                         Case 2 'GRID LINES.
                             xGrid = False
                             If plot.Axis(2).GridMajor.Active Then xGrid = True
                             If plot.Axis(2).GridMinor.Active Then xGrid = True
-                            If xGrid Then Call LineRenderer.DrawAxisElement(2, plot.Axis(2), plot.Meta, Grf)
+                            If xGrid Then Call LineRenderer.DrawAxisPart(2, plot.Axis(2), plot.Meta, Grf)
                             ' Axis 3's grid is drawn only when axis 2 has none, so at most one
                             ' horizontal-axis grid is drawn.
                             If Not xGrid Then
                                 If plot.Axis(3).GridMajor.Active Then xGrid = True
                                 If plot.Axis(3).GridMinor.Active Then xGrid = True
-                                If xGrid Then Call LineRenderer.DrawAxisElement(2, plot.Axis(3), plot.Meta, Grf)
+                                If xGrid Then Call LineRenderer.DrawAxisPart(2, plot.Axis(3), plot.Meta, Grf)
                             End If
                             ' The extra lines are drawn with this grid pass using mode 0, and with
                             ' the vertical grid pass using mode 1.
@@ -448,28 +448,28 @@ Partial Module AxisLayoutModule
                             If plot.Axis(0).Ref.Active Then Call AxisGeometry.DrawTickLabels(plot.Axis(0), Grf)
                             If plot.Axis(1).Ref.Active Then Call AxisGeometry.DrawTickLabels(plot.Axis(1), Grf)
                         Case 7 'VERTICAL AXIS LINES.
-                            If plot.Axis(0).Line.Active = 1 Then Call LineRenderer.DrawAxisElement(7, plot.Axis(0), plot.Meta, Grf)
-                            If plot.Axis(1).Line.Active = 1 Then Call LineRenderer.DrawAxisElement(7, plot.Axis(1), plot.Meta, Grf)
+                            If plot.Axis(0).Line.Active = 1 Then Call LineRenderer.DrawAxisPart(7, plot.Axis(0), plot.Meta, Grf)
+                            If plot.Axis(1).Line.Active = 1 Then Call LineRenderer.DrawAxisPart(7, plot.Axis(1), plot.Meta, Grf)
                         Case 9 'RIGHT/LEFT AXIS TICKS.
                             'TRANSFER MAJOR AND MINOR TICK LINES TO METAFILE.
                             yTicks = False
                             If plot.Axis(0).TickMajor.Active Then yTicks = True
                             If plot.Axis(0).TickMinor.Active Then yTicks = True
-                            If yTicks Then Call LineRenderer.DrawAxisElement(9, plot.Axis(0), plot.Meta, Grf)
+                            If yTicks Then Call LineRenderer.DrawAxisPart(9, plot.Axis(0), plot.Meta, Grf)
                             yTicks = False
                             If plot.Axis(1).TickMajor.Active Then yTicks = True
                             If plot.Axis(1).TickMinor.Active Then yTicks = True
-                            If yTicks Then Call LineRenderer.DrawAxisElement(9, plot.Axis(1), plot.Meta, Grf)
+                            If yTicks Then Call LineRenderer.DrawAxisPart(9, plot.Axis(1), plot.Meta, Grf)
                         Case 3 'VERTICAL GRID LINES.
                             yGrid = False
                             If plot.Axis(0).GridMajor.Active Then yGrid = True
                             If plot.Axis(0).GridMinor.Active Then yGrid = True
-                            If yGrid Then Call LineRenderer.DrawAxisElement(3, plot.Axis(0), plot.Meta, Grf)
+                            If yGrid Then Call LineRenderer.DrawAxisPart(3, plot.Axis(0), plot.Meta, Grf)
                             ' Axis 1's grid is drawn only when axis 0 has none.
                             If Not yGrid Then
                                 If plot.Axis(1).GridMajor.Active Then yGrid = True
                                 If plot.Axis(1).GridMinor.Active Then yGrid = True
-                                If yGrid Then Call LineRenderer.DrawAxisElement(3, plot.Axis(1), plot.Meta, Grf)
+                                If yGrid Then Call LineRenderer.DrawAxisPart(3, plot.Axis(1), plot.Meta, Grf)
                             End If
                             Call LineRenderer.DrawRotatedExtraLines(1, plot.Meta, plot.NumExtraLines, plot.ExtraLines, plot.ExtraLineAddEnds, plot.Axis(0), plot.Axis(2), Grf)
                         Case 16 'PLOT LINES.
@@ -530,23 +530,23 @@ Partial Module AxisLayoutModule
             End Using
         End Using
         'RESTORE LABEL VALUES.
-        Call ChartHelpers.RestoreLabelText(plot.Axis(2).Label)
-        Call ChartHelpers.RestoreLabelText(plot.Axis(3).Label)
-        Call ChartHelpers.RestoreLabelText(plot.Axis(0).Label)
-        Call ChartHelpers.RestoreLabelText(plot.Axis(1).Label)
-        Call ChartHelpers.RestoreLabelText(plot.Labs.Title1(2))
-        Call ChartHelpers.RestoreLabelText(plot.Labs.Title2(2))
-        Call ChartHelpers.RestoreLabelText(plot.Labs.Title1(3))
-        Call ChartHelpers.RestoreLabelText(plot.Labs.Title2(3))
-        Call ChartHelpers.RestoreLabelText(plot.Labs.Title1(0))
-        Call ChartHelpers.RestoreLabelText(plot.Labs.Title2(0))
-        Call ChartHelpers.RestoreLabelText(plot.Labs.Title1(1))
-        Call ChartHelpers.RestoreLabelText(plot.Labs.Title2(1))
+        Call ChartHelpers.ClearLabelText(plot.Axis(2).Label)
+        Call ChartHelpers.ClearLabelText(plot.Axis(3).Label)
+        Call ChartHelpers.ClearLabelText(plot.Axis(0).Label)
+        Call ChartHelpers.ClearLabelText(plot.Axis(1).Label)
+        Call ChartHelpers.ClearLabelText(plot.Labs.Title1(2))
+        Call ChartHelpers.ClearLabelText(plot.Labs.Title2(2))
+        Call ChartHelpers.ClearLabelText(plot.Labs.Title1(3))
+        Call ChartHelpers.ClearLabelText(plot.Labs.Title2(3))
+        Call ChartHelpers.ClearLabelText(plot.Labs.Title1(0))
+        Call ChartHelpers.ClearLabelText(plot.Labs.Title2(0))
+        Call ChartHelpers.ClearLabelText(plot.Labs.Title1(1))
+        Call ChartHelpers.ClearLabelText(plot.Labs.Title2(1))
         For restoreIndex = 1 To plot.Labs.NumComments
-            Call ChartHelpers.RestoreLabelText(plot.Labs.Comments(restoreIndex))
+            Call ChartHelpers.ClearLabelText(plot.Labs.Comments(restoreIndex))
         Next restoreIndex
-        Call ChartHelpers.RestoreLabelText(plot.Legend.Label)
-        Call ChartHelpers.RestoreLabelText(plot.Legend.Label2)
+        Call ChartHelpers.ClearLabelText(plot.Legend.Label)
+        Call ChartHelpers.ClearLabelText(plot.Legend.Label2)
     End Sub
 End Module
 End Namespace

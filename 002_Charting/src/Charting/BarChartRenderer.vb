@@ -460,29 +460,29 @@ Partial Module BarChartRenderer
                     icode = iOrder(BarC.Order(ip))
                     Select Case icode
                         Case 0 'draw labels for each axis
-                            ChartHelpers.DrawVerticalTitle(BarC.Meta.AxisLoc(TopIndex), BarC.Meta.AxisLoc(BottomIndex), BarC.Meta.iPlot(TopIndex), BarC.Meta.iPlot(BottomIndex), BarC.Meta.Title1(LeftIndex), LeftIndex, BarC.Labs.Title1(LeftIndex), g)
-                            ChartHelpers.DrawVerticalTitle(BarC.Meta.AxisLoc(TopIndex), BarC.Meta.AxisLoc(BottomIndex), BarC.Meta.iPlot(TopIndex), BarC.Meta.iPlot(BottomIndex), BarC.Meta.Title2(LeftIndex), LeftIndex, BarC.Labs.Title2(LeftIndex), g)
+                            ChartHelpers.PlaceTitle(BarC.Meta.AxisLoc(TopIndex), BarC.Meta.AxisLoc(BottomIndex), BarC.Meta.iPlot(TopIndex), BarC.Meta.iPlot(BottomIndex), BarC.Meta.Title1(LeftIndex), LeftIndex, BarC.Labs.Title1(LeftIndex), g)
+                            ChartHelpers.PlaceTitle(BarC.Meta.AxisLoc(TopIndex), BarC.Meta.AxisLoc(BottomIndex), BarC.Meta.iPlot(TopIndex), BarC.Meta.iPlot(BottomIndex), BarC.Meta.Title2(LeftIndex), LeftIndex, BarC.Labs.Title2(LeftIndex), g)
 
-                            ChartHelpers.DrawVerticalTitle(BarC.Meta.AxisLoc(TopIndex), BarC.Meta.AxisLoc(BottomIndex), BarC.Meta.iPlot(TopIndex), BarC.Meta.iPlot(BottomIndex), BarC.Meta.Title1(RightIndex), RightIndex, BarC.Labs.Title1(RightIndex), g)
+                            ChartHelpers.PlaceTitle(BarC.Meta.AxisLoc(TopIndex), BarC.Meta.AxisLoc(BottomIndex), BarC.Meta.iPlot(TopIndex), BarC.Meta.iPlot(BottomIndex), BarC.Meta.Title1(RightIndex), RightIndex, BarC.Labs.Title1(RightIndex), g)
 
-                            ChartHelpers.DrawVerticalTitle(BarC.Meta.AxisLoc(TopIndex), BarC.Meta.AxisLoc(BottomIndex), BarC.Meta.iPlot(TopIndex), BarC.Meta.iPlot(BottomIndex), BarC.Meta.Title2(RightIndex), RightIndex, BarC.Labs.Title2(RightIndex), g)
+                            ChartHelpers.PlaceTitle(BarC.Meta.AxisLoc(TopIndex), BarC.Meta.AxisLoc(BottomIndex), BarC.Meta.iPlot(TopIndex), BarC.Meta.iPlot(BottomIndex), BarC.Meta.Title2(RightIndex), RightIndex, BarC.Labs.Title2(RightIndex), g)
 
-                            ChartHelpers.DrawHorizontalTitle(BarC.Meta.Title1(TopIndex), BarC.Meta.AxisLoc(LeftIndex), BarC.Meta.AxisLoc(RightIndex), TopIndex, BarC.Labs.Title1(TopIndex), g)
+                            ChartHelpers.DrawTitle(BarC.Meta.Title1(TopIndex), BarC.Meta.AxisLoc(LeftIndex), BarC.Meta.AxisLoc(RightIndex), TopIndex, BarC.Labs.Title1(TopIndex), g)
 
-                            ChartHelpers.DrawHorizontalTitle(BarC.Meta.Title2(TopIndex), BarC.Meta.AxisLoc(LeftIndex), BarC.Meta.AxisLoc(RightIndex), TopIndex, BarC.Labs.Title2(TopIndex), g)
+                            ChartHelpers.DrawTitle(BarC.Meta.Title2(TopIndex), BarC.Meta.AxisLoc(LeftIndex), BarC.Meta.AxisLoc(RightIndex), TopIndex, BarC.Labs.Title2(TopIndex), g)
 
-                            ChartHelpers.DrawHorizontalTitle(BarC.Meta.Title1(BottomIndex), BarC.Meta.AxisLoc(LeftIndex), BarC.Meta.AxisLoc(RightIndex), BottomIndex, BarC.Labs.Title1(BottomIndex), g)
+                            ChartHelpers.DrawTitle(BarC.Meta.Title1(BottomIndex), BarC.Meta.AxisLoc(LeftIndex), BarC.Meta.AxisLoc(RightIndex), BottomIndex, BarC.Labs.Title1(BottomIndex), g)
 
-                            ChartHelpers.DrawHorizontalTitle(BarC.Meta.Title2(BottomIndex), BarC.Meta.AxisLoc(LeftIndex), BarC.Meta.AxisLoc(RightIndex), BottomIndex, BarC.Labs.Title2(BottomIndex), g)
+                            ChartHelpers.DrawTitle(BarC.Meta.Title2(BottomIndex), BarC.Meta.AxisLoc(LeftIndex), BarC.Meta.AxisLoc(RightIndex), BottomIndex, BarC.Labs.Title2(BottomIndex), g)
 
                         Case 1
-                            ChartHelpers.DrawVerticalTitle(BarC.Meta.AxisLoc(TopIndex), BarC.Meta.AxisLoc(BottomIndex), BarC.Meta.AxisLoc(TopIndex), BarC.Meta.AxisLoc(BottomIndex), BarC.Meta.AxisLabelLoc(LeftIndex), BarC.Meta.HiHort, BarC.Axis(BarC.Meta.HiHort).Label, g)
+                            ChartHelpers.PlaceTitle(BarC.Meta.AxisLoc(TopIndex), BarC.Meta.AxisLoc(BottomIndex), BarC.Meta.AxisLoc(TopIndex), BarC.Meta.AxisLoc(BottomIndex), BarC.Meta.AxisLabelLoc(LeftIndex), BarC.Meta.HiHort, BarC.Axis(BarC.Meta.HiHort).Label, g)
 
-                            ChartHelpers.DrawVerticalTitle(BarC.Meta.AxisLoc(TopIndex), BarC.Meta.AxisLoc(BottomIndex), BarC.Meta.AxisLoc(TopIndex), BarC.Meta.AxisLoc(BottomIndex), BarC.Meta.AxisLabelLoc(RightIndex), BarC.Meta.LoHort, BarC.Axis(BarC.Meta.LoHort).Label, g)
+                            ChartHelpers.PlaceTitle(BarC.Meta.AxisLoc(TopIndex), BarC.Meta.AxisLoc(BottomIndex), BarC.Meta.AxisLoc(TopIndex), BarC.Meta.AxisLoc(BottomIndex), BarC.Meta.AxisLabelLoc(RightIndex), BarC.Meta.LoHort, BarC.Axis(BarC.Meta.LoHort).Label, g)
 
-                            ChartHelpers.DrawHorizontalTitle(BarC.Meta.AxisLabelLoc(TopIndex), BarC.Meta.AxisLoc(LeftIndex), BarC.Meta.AxisLoc(RightIndex), BarC.Meta.LoVert, BarC.Axis(BarC.Meta.LoVert).Label, g)
+                            ChartHelpers.DrawTitle(BarC.Meta.AxisLabelLoc(TopIndex), BarC.Meta.AxisLoc(LeftIndex), BarC.Meta.AxisLoc(RightIndex), BarC.Meta.LoVert, BarC.Axis(BarC.Meta.LoVert).Label, g)
 
-                            ChartHelpers.DrawHorizontalTitle(BarC.Meta.AxisLabelLoc(BottomIndex), BarC.Meta.AxisLoc(LeftIndex), BarC.Meta.AxisLoc(RightIndex), BarC.Meta.HiVert, BarC.Axis(BarC.Meta.HiVert).Label, g)
+                            ChartHelpers.DrawTitle(BarC.Meta.AxisLabelLoc(BottomIndex), BarC.Meta.AxisLoc(LeftIndex), BarC.Meta.AxisLoc(RightIndex), BarC.Meta.HiVert, BarC.Axis(BarC.Meta.HiVert).Label, g)
 
                         Case 2
                             bAddExtraBorder = False

@@ -263,14 +263,14 @@ Partial Module BoxPlotModule
 
             'Grid Lines with title
             With GridLine1(1)
-                .Active = Inactive
+                .Active = _ActivateType.Inactive
                 .Txt = ""
                 .Line.DefineLine(_ObjectNumType.One, _LineDirection.Horizontal, 1, Color.DarkBlue)
                 .LineAddEnds.DefineAddEnds(1)
             End With
 
             With GridLine2(1)
-                .Active = Inactive
+                .Active = _ActivateType.Inactive
                 .Txt = ""
                 .Line.DefineLine(_ObjectNumType.One, _LineDirection.Horizontal, 1, Color.DarkBlue)
                 .LineAddEnds.DefineAddEnds(1)
@@ -278,14 +278,14 @@ Partial Module BoxPlotModule
 
             'Vertical grid lines
             With GridLine1(0)
-                .Active = Inactive
+                .Active = _ActivateType.Inactive
                 .Txt = ""
                 .Line.DefineLine(_ObjectNumType.One, _LineDirection.Vertical, 1, Color.DarkRed)
                 .LineAddEnds.DefineAddEnds(1)
             End With
 
             With GridLine2(0)
-                .Active = Inactive
+                .Active = _ActivateType.Inactive
                 .Txt = ""
                 .Line.DefineLine(_ObjectNumType.One, _LineDirection.Vertical, 1, Color.DarkRed)
                 .LineAddEnds.DefineAddEnds(1)
@@ -294,25 +294,25 @@ Partial Module BoxPlotModule
             '--------------!!--!!--!!-------------------------------------------
             Meta.iExtend(0) = 0
             Meta.iExtend(1) = 0
-            Meta.iExtendActive(0) = Active     'show new extended variables
-            Meta.iExtendActive(1) = Active     'show new extended variables
+            Meta.iExtendActive(0) = _ActiveType.Active     'show new extended variables
+            Meta.iExtendActive(1) = _ActiveType.Active     'show new extended variables
             Meta.iExtend(2) = 0
             Meta.iExtend(3) = 0
-            Meta.iExtendActive(2) = Active     'show new extended variables
-            Meta.iExtendActive(3) = Active     'show new extended variables
+            Meta.iExtendActive(2) = _ActiveType.Active     'show new extended variables
+            Meta.iExtendActive(3) = _ActiveType.Active     'show new extended variables
 
             'Left scale
             With Axis(0)
-                .Active = Active
+                .Active = _ActiveType.Active
                 .CrossesAxis = "" 'Show defaults to empty text (scales will be aligned with plot area)
-                .TickMajor.DefineTick(Active, 1, 6, 0, Color.Black)
+                .TickMajor.DefineTick(_ActiveType.Active, 1, 6, 0, Color.Black)
                 .TickMinor.DefineTick(0, 1, 3, 0, Color.Black)
                 .Scale = 1         'scale in percent of data Min to data Max
                 .LogBaseId = 8    'base 2
                 .LogFormat = 0
                 .Line.DefineLine(_ObjectNumType.One, _LineDirection.Vertical, 1, Color.Black)
                 .LineAddEnds.DefineAddEnds(1)
-                .Line.Active = Active
+                .Line.Active = _ActiveType.Active
             End With
 
             'right axis
@@ -326,7 +326,7 @@ Partial Module BoxPlotModule
                 .LogFormat = 0
                 .Line.DefineLine(_ObjectNumType.One, _LineDirection.Vertical, 1, Color.Black)
                 .LineAddEnds.DefineAddEnds(1)
-                .Line.Active = Inactive
+                .Line.Active = _ActivateType.Inactive
             End With
 
             'Top Axis
@@ -340,21 +340,21 @@ Partial Module BoxPlotModule
                 .LogFormat = 0
                 .Line.DefineLine(_ObjectNumType.One, _LineDirection.Vertical, 1, Color.Black)
                 .LineAddEnds.DefineAddEnds(1)
-                .Line.Active = Inactive
+                .Line.Active = _ActivateType.Inactive
             End With
 
             'Bottom axis
             With Axis(3)
-                .Active = Active
+                .Active = _ActiveType.Active
                 .CrossesAxis = "" 'default
-                .TickMajor.DefineTick(Active, 1, 6, 0, Color.Black)
+                .TickMajor.DefineTick(_ActiveType.Active, 1, 6, 0, Color.Black)
                 .TickMinor.DefineTick(0, 1, 3, 0, Color.Black)
                 .Scale = 0
                 .LogBaseId = 8    'base 2
                 .LogFormat = 0
                 .Line.DefineLine(_ObjectNumType.One, _LineDirection.Vertical, 1, Color.Black)
                 .LineAddEnds.DefineAddEnds(1)
-                .Line.Active = Active
+                .Line.Active = _ActiveType.Active
             End With
 
             DendrogramTypes.InitAxisParms(Me)        'initialize things that won't writeout (axistype.back and .pos)
@@ -377,7 +377,7 @@ Partial Module BoxPlotModule
             Axis(3).Label.ApplyStyle(8)
 
             With Axis(0)
-                .Ref.Active = Active
+                .Ref.Active = _ActiveType.Active
                 .Ref.MajorType = 0       '0=not input 1=number   2=list of numbers
                 .Ref.MajorList = ""      'Major unit list
                 .Ref.MajorCountIn = 5    'number of major units
@@ -413,11 +413,11 @@ Partial Module BoxPlotModule
             Axis(1).Ref = CType(Axis(0).Ref.Clone, ChartStructures.RefStructure)
             Axis(1).Ref.Label.HortAlign(0) = 0
             Axis(1).Ref.Label.HortAlign(1) = 1
-            Axis(1).Ref.Active = Inactive
-            Axis(1).Ref.Label.Active = Inactive
+            Axis(1).Ref.Active = _ActivateType.Inactive
+            Axis(1).Ref.Label.Active = _ActivateType.Inactive
 
             With Axis(3)
-                .Ref.Active = Active
+                .Ref.Active = _ActiveType.Active
                 .Ref.MajorType = 0       '0=not input 1=number   2=list of numbers
                 .Ref.MajorList = ""      'Major unit list
                 .Ref.MajorCountIn = 5    'number of major units
@@ -451,8 +451,8 @@ Partial Module BoxPlotModule
             ' the Axis(3) block must run first.
             Axis(2).Ref = CType(Axis(3).Ref.Clone, ChartStructures.RefStructure)
             With Axis(2)
-                .Ref.Active = Inactive
-                .Ref.Label.Active = Inactive
+                .Ref.Active = _ActivateType.Inactive
+                .Ref.Label.Active = _ActivateType.Inactive
                 .Ref.Label.HortAlign(0) = 0
                 .Ref.Label.HortAlign(1) = 1
             End With
@@ -463,10 +463,10 @@ Partial Module BoxPlotModule
             Axis(1).GridMajor.DefinePen(Inactive)
             Axis(1).GridMinor.DefinePen(Inactive)
             ' Grid lines are on for the top and bottom axes and off for the left and right axes.
-            Axis(2).GridMajor.DefinePen(Active)
-            Axis(2).GridMinor.DefinePen(Active)
-            Axis(3).GridMajor.DefinePen(Active)
-            Axis(3).GridMinor.DefinePen(Active)
+            Axis(2).GridMajor.DefinePen(_ActiveType.Active)
+            Axis(2).GridMinor.DefinePen(_ActiveType.Active)
+            Axis(3).GridMajor.DefinePen(_ActiveType.Active)
+            Axis(3).GridMinor.DefinePen(_ActiveType.Active)
 
         End Sub
 

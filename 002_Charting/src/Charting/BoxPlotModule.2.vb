@@ -566,10 +566,10 @@ Namespace Charting
                     If g.CancellationPending = True Then Exit Sub
 
                     ' Axis lines are drawn once with order -1 before the ordered drawing loop.
-                    LineRenderer.DrawAxisLines(-1, e.Axis(e.Meta.LoVert), e.Meta, ghPlot)
-                    LineRenderer.DrawAxisLines(-1, e.Axis(e.Meta.HiVert), e.Meta, ghPlot)
-                    LineRenderer.DrawAxisLines(-1, e.Axis(e.Meta.HiHort), e.Meta, ghPlot)
-                    LineRenderer.DrawAxisLines(-1, e.Axis(e.Meta.LoHort), e.Meta, ghPlot)
+                    LineRenderer.DrawAxisPart(-1, e.Axis(e.Meta.LoVert), e.Meta, ghPlot)
+                    LineRenderer.DrawAxisPart(-1, e.Axis(e.Meta.HiVert), e.Meta, ghPlot)
+                    LineRenderer.DrawAxisPart(-1, e.Axis(e.Meta.HiHort), e.Meta, ghPlot)
+                    LineRenderer.DrawAxisPart(-1, e.Axis(e.Meta.LoHort), e.Meta, ghPlot)
 
                     'Set the curve points boxplot curves if there are any.  Final points for plotting
                     Call ComputeDensities(e, plotData, plotValues, sortIndex, groupIndex, densityTrace, densityPoints, fiveNumSummaries)
@@ -620,12 +620,12 @@ Namespace Charting
                                 ' minor grid active.
                                 If e.Axis(e.Meta.HiHort).GridMajor.Active Then drawHoriz = True
                                 If e.Axis(e.Meta.HiHort).GridMinor.Active Then drawHoriz = True
-                                If drawHoriz Then Call LineRenderer.DrawAxisLines(_POrder.GridLinesHMajor, e.Axis(e.Meta.HiHort), e.Meta, ghPlot)
+                                If drawHoriz Then Call LineRenderer.DrawAxisPart(_POrder.GridLinesHMajor, e.Axis(e.Meta.HiHort), e.Meta, ghPlot)
 
                                 If drawHoriz = False Then
                                     If e.Axis(e.Meta.LoHort).GridMajor.Active Then drawHoriz = True
                                     If e.Axis(e.Meta.LoHort).GridMinor.Active Then drawHoriz = True
-                                    If drawHoriz Then Call LineRenderer.DrawAxisLines(_POrder.GridLinesHMajor, e.Axis(e.Meta.LoHort), e.Meta, ghPlot)
+                                    If drawHoriz Then Call LineRenderer.DrawAxisPart(_POrder.GridLinesHMajor, e.Axis(e.Meta.LoHort), e.Meta, ghPlot)
                                 End If
                                 'Draws Extra lines that are on the X data
                                 Call LineRenderer.DrawRotatedExtraLines(0, e.Meta, e.NumExtraLines, e.ExtraLines, e.ExtraLineAddEnds, e.Axis(e.Meta.LoVert), e.Axis(e.Meta.HiHort), ghPlot)
@@ -638,19 +638,19 @@ Namespace Charting
                                 ' axis taking priority over the high one.
                                 If e.Axis(e.Meta.LoVert).GridMajor.Active Then drawVert = True
                                 If e.Axis(e.Meta.LoVert).GridMinor.Active Then drawVert = True
-                                If drawVert Then Call LineRenderer.DrawAxisLines(_POrder.GridLinesNMajor, e.Axis(e.Meta.LoVert), e.Meta, ghPlot)
+                                If drawVert Then Call LineRenderer.DrawAxisPart(_POrder.GridLinesNMajor, e.Axis(e.Meta.LoVert), e.Meta, ghPlot)
 
                                 If drawVert = False Then
                                     If e.Axis(e.Meta.HiVert).GridMajor.Active Then drawVert = True
                                     If e.Axis(e.Meta.HiVert).GridMinor.Active Then drawVert = True
-                                    If drawVert Then Call LineRenderer.DrawAxisLines(_POrder.GridLinesNMajor, e.Axis(e.Meta.HiVert), e.Meta, ghPlot)
+                                    If drawVert Then Call LineRenderer.DrawAxisPart(_POrder.GridLinesNMajor, e.Axis(e.Meta.HiVert), e.Meta, ghPlot)
                                 End If
                                 'Draws Extra lines that are on the Y data
                                 Call LineRenderer.DrawRotatedExtraLines(1, e.Meta, e.NumExtraLines, e.ExtraLines, e.ExtraLineAddEnds, e.Axis(e.Meta.LoVert), e.Axis(e.Meta.HiHort), ghPlot)
                             Case _POrder.NumAxisHMajor
                                 'Draws the 0% and 100% on the Horizontal Categorical axis
-                                If e.Axis(e.Meta.HiHort).Line.Active = _ActiveType.Active Then Call LineRenderer.DrawAxisLines(_POrder.NumAxisHMajor, e.Axis(e.Meta.HiHort), e.Meta, ghPlot)
-                                If e.Axis(e.Meta.LoHort).Line.Active = _ActiveType.Active Then Call LineRenderer.DrawAxisLines(_POrder.NumAxisHMajor, e.Axis(e.Meta.LoHort), e.Meta, ghPlot)
+                                If e.Axis(e.Meta.HiHort).Line.Active = _ActiveType.Active Then Call LineRenderer.DrawAxisPart(_POrder.NumAxisHMajor, e.Axis(e.Meta.HiHort), e.Meta, ghPlot)
+                                If e.Axis(e.Meta.LoHort).Line.Active = _ActiveType.Active Then Call LineRenderer.DrawAxisPart(_POrder.NumAxisHMajor, e.Axis(e.Meta.LoHort), e.Meta, ghPlot)
                             Case _POrder.NumAxisNMajor
                                 'Draws the 0% and 100% on the Vertical Numerical Axis
                                 If e.Axis(e.Meta.HiHort).Ref.Active Then AxisGeometry.QCShowRef(e.Axis(e.Meta.HiHort), ghPlot)
@@ -662,7 +662,7 @@ Namespace Charting
                                 If e.Axis(e.Meta.HiHort).TickMajor.Active Then drawHTicks = True
                                 If e.Axis(e.Meta.HiHort).TickMinor.Active Then drawHTicks = True
                                 If drawHTicks Then
-                                    Call LineRenderer.DrawAxisLines(_POrder.AxisTickMajorH, e.Axis(e.Meta.HiHort), e.Meta, ghPlot)
+                                    Call LineRenderer.DrawAxisPart(_POrder.AxisTickMajorH, e.Axis(e.Meta.HiHort), e.Meta, ghPlot)
                                 End If
 
                                 drawHTicks = False
@@ -671,11 +671,11 @@ Namespace Charting
                                 If e.Axis(e.Meta.LoHort).TickMajor.Active Then drawHTicks = True
                                 If e.Axis(e.Meta.LoHort).TickMinor.Active Then drawHTicks = True
 
-                                Call LineRenderer.DrawAxisLines(_POrder.AxisTickMajorH, e.Axis(e.Meta.LoHort), e.Meta, ghPlot)
+                                Call LineRenderer.DrawAxisPart(_POrder.AxisTickMajorH, e.Axis(e.Meta.LoHort), e.Meta, ghPlot)
                             Case _POrder.NumAxisHNumAxisN
                                 'Draws the vertical axis lines
-                                If e.Axis(e.Meta.LoVert).Line.Active = _ActiveType.Active Then Call LineRenderer.DrawAxisLines(_POrder.NumAxisHNumAxisN, e.Axis(e.Meta.LoVert), e.Meta, ghPlot)
-                                If e.Axis(e.Meta.HiVert).Line.Active = _ActiveType.Active Then Call LineRenderer.DrawAxisLines(_POrder.NumAxisHNumAxisN, e.Axis(e.Meta.HiVert), e.Meta, ghPlot)
+                                If e.Axis(e.Meta.LoVert).Line.Active = _ActiveType.Active Then Call LineRenderer.DrawAxisPart(_POrder.NumAxisHNumAxisN, e.Axis(e.Meta.LoVert), e.Meta, ghPlot)
+                                If e.Axis(e.Meta.HiVert).Line.Active = _ActiveType.Active Then Call LineRenderer.DrawAxisPart(_POrder.NumAxisHNumAxisN, e.Axis(e.Meta.HiVert), e.Meta, ghPlot)
                             Case _POrder.AxisHRef
                                 If e.Axis(e.Meta.LoVert).Ref.Active Then AxisGeometry.QCShowRef(e.Axis(e.Meta.LoVert), ghPlot)
                                 If e.Axis(e.Meta.HiVert).Ref.Active Then AxisGeometry.QCShowRef(e.Axis(e.Meta.HiVert), ghPlot)
@@ -686,14 +686,14 @@ Namespace Charting
                                 If e.Axis(e.Meta.LoVert).TickMajor.Active Then drawVTicks = True
                                 If e.Axis(e.Meta.LoVert).TickMinor.Active Then drawVTicks = True
                                 If drawVTicks Then
-                                    Call LineRenderer.DrawAxisLines(_POrder.AxisTickMajorN, e.Axis(e.Meta.LoVert), e.Meta, ghPlot)
+                                    Call LineRenderer.DrawAxisPart(_POrder.AxisTickMajorN, e.Axis(e.Meta.LoVert), e.Meta, ghPlot)
                                 End If
                                 drawVTicks = False
                                 'Left
                                 If e.Axis(e.Meta.HiVert).TickMajor.Active Then drawVTicks = True
                                 If e.Axis(e.Meta.HiVert).TickMinor.Active Then drawVTicks = True
                                 If drawVTicks Then
-                                    Call LineRenderer.DrawAxisLines(_POrder.AxisTickMajorN, e.Axis(e.Meta.HiVert), e.Meta, ghPlot)
+                                    Call LineRenderer.DrawAxisPart(_POrder.AxisTickMajorN, e.Axis(e.Meta.HiVert), e.Meta, ghPlot)
                                 End If
                             Case _POrder.Curve
                                 Call DrawCurvePartsBP(_POrder.Curve, e, plotValues, sortIndex, groupIndex, groupLabels, densityTrace, densityPoints, fiveNumSummaries, ghPlot)

@@ -430,10 +430,10 @@ Friend Sub RenderContour( _
         Exit Sub
       End If
 
-      LineRenderer.AxisToPix(-1, e.Axis(0), e.Meta, gr)
-      LineRenderer.AxisToPix(-1, e.Axis(1), e.Meta, gr)
-      LineRenderer.AxisToPix(-1, e.Axis(2), e.Meta, gr)
-      LineRenderer.AxisToPix(-1, e.Axis(3), e.Meta, gr)
+      LineRenderer.DrawAxisPart(-1, e.Axis(0), e.Meta, gr)
+      LineRenderer.DrawAxisPart(-1, e.Axis(1), e.Meta, gr)
+      LineRenderer.DrawAxisPart(-1, e.Axis(2), e.Meta, gr)
+      LineRenderer.DrawAxisPart(-1, e.Axis(3), e.Meta, gr)
 
 
       ' inds maps each order slot to a plot element code, and the draw loop below reads it through
@@ -469,10 +469,10 @@ Friend Sub RenderContour( _
           Case Is = _Plot_Order.Horizontal_Reference_Line
             ' Only the value 1 turns a reference line on.
             If e.Axis(2).Line.Active = 1 Then
-              LineRenderer.AxisToPix(4, e.Axis(2), e.Meta, gr)
+              LineRenderer.DrawAxisPart(4, e.Axis(2), e.Meta, gr)
             End If
             If e.Axis(3).Line.Active = 1 Then
-              LineRenderer.AxisToPix(4, e.Axis(3), e.Meta, gr)
+              LineRenderer.DrawAxisPart(4, e.Axis(3), e.Meta, gr)
             End If
 
 
@@ -489,7 +489,7 @@ Friend Sub RenderContour( _
             End If
 
             If MajMnrLabReference Then
-              LineRenderer.AxisToPix(6, e.Axis(2), e.Meta, gr)
+              LineRenderer.DrawAxisPart(6, e.Axis(2), e.Meta, gr)
             End If
 
 
@@ -502,7 +502,7 @@ Friend Sub RenderContour( _
               MajMnrLabReference = True
             End If
 
-            LineRenderer.AxisToPix(6, e.Axis(3), e.Meta, gr)
+            LineRenderer.DrawAxisPart(6, e.Axis(3), e.Meta, gr)
 
 
           Case Is = _Plot_Order.Horizontal_Grid_Lines
@@ -515,7 +515,7 @@ Friend Sub RenderContour( _
             End If
 
             If MajMnrLabReference Then
-              LineRenderer.AxisToPix(2, e.Axis(2), e.Meta, gr)
+              LineRenderer.DrawAxisPart(2, e.Axis(2), e.Meta, gr)
             End If
 
             ' Axis 3 grid lines are considered only when axis 2 has neither major nor minor grid
@@ -529,7 +529,7 @@ Friend Sub RenderContour( _
               End If
 
               If MajMnrLabReference Then
-                LineRenderer.AxisToPix(2, e.Axis(3), e.Meta, gr)
+                LineRenderer.DrawAxisPart(2, e.Axis(3), e.Meta, gr)
               End If
             End If
 
@@ -546,10 +546,10 @@ Friend Sub RenderContour( _
 
           Case Is = _Plot_Order.Vertical_Reference_Line
             If e.Axis(0).Line.Active = 1 Then
-              LineRenderer.AxisToPix(7, e.Axis(0), e.Meta, gr)
+              LineRenderer.DrawAxisPart(7, e.Axis(0), e.Meta, gr)
             End If
             If e.Axis(1).Line.Active = 1 Then
-              LineRenderer.AxisToPix(7, e.Axis(1), e.Meta, gr)
+              LineRenderer.DrawAxisPart(7, e.Axis(1), e.Meta, gr)
             End If
 
           Case Is = _Plot_Order.Vertical_Tick_Marks
@@ -563,7 +563,7 @@ Friend Sub RenderContour( _
             End If
 
             If MajMnrLabReference Then
-              LineRenderer.AxisToPix(9, e.Axis(0), e.Meta, gr)
+              LineRenderer.DrawAxisPart(9, e.Axis(0), e.Meta, gr)
             End If
 
             MajMnrLabReference = False
@@ -571,7 +571,7 @@ Friend Sub RenderContour( _
             If e.Axis(1).TickMinor.Active <> 0 Then MajMnrLabReference = True
 
             If MajMnrLabReference Then
-              LineRenderer.AxisToPix(9, e.Axis(1), e.Meta, gr)
+              LineRenderer.DrawAxisPart(9, e.Axis(1), e.Meta, gr)
             End If
 
           Case Is = _Plot_Order.Vertical_Grid_Lines
@@ -584,7 +584,7 @@ Friend Sub RenderContour( _
             End If
 
             If MajMnrLabReference Then
-              LineRenderer.AxisToPix(3, e.Axis(0), e.Meta, gr)
+              LineRenderer.DrawAxisPart(3, e.Axis(0), e.Meta, gr)
             End If
 
             ' Same rule for the vertical pair: axis 1 grid lines are considered only when axis 0
@@ -598,7 +598,7 @@ Friend Sub RenderContour( _
               End If
 
               If MajMnrLabReference Then
-                LineRenderer.AxisToPix(3, e.Axis(1), e.Meta, gr)
+                LineRenderer.DrawAxisPart(3, e.Axis(1), e.Meta, gr)
               End If
             End If
 
@@ -751,25 +751,25 @@ Friend Sub RenderContour( _
   End Using
 
   ' Reached only after the draw loop completes. Covers the same labels built before drawing.
-  ChartHelpers.TitleFormatFinal(e.Axis(2).Label)
-  ChartHelpers.TitleFormatFinal(e.Axis(3).Label)
-  ChartHelpers.TitleFormatFinal(e.Axis(0).Label)
-  ChartHelpers.TitleFormatFinal(e.Axis(1).Label)
-  ChartHelpers.TitleFormatFinal(e.Labs.Title1(2))
-  ChartHelpers.TitleFormatFinal(e.Labs.Title2(2))
-  ChartHelpers.TitleFormatFinal(e.Labs.Title1(3))
-  ChartHelpers.TitleFormatFinal(e.Labs.Title2(3))
-  ChartHelpers.TitleFormatFinal(e.Labs.Title1(0))
-  ChartHelpers.TitleFormatFinal(e.Labs.Title2(0))
-  ChartHelpers.TitleFormatFinal(e.Labs.Title1(1))
-  ChartHelpers.TitleFormatFinal(e.Labs.Title2(1))
-  ChartHelpers.TitleFormatFinal(e.GradientLegend.Title) ' & Gradient title
+  ChartHelpers.ClearLabelText(e.Axis(2).Label)
+  ChartHelpers.ClearLabelText(e.Axis(3).Label)
+  ChartHelpers.ClearLabelText(e.Axis(0).Label)
+  ChartHelpers.ClearLabelText(e.Axis(1).Label)
+  ChartHelpers.ClearLabelText(e.Labs.Title1(2))
+  ChartHelpers.ClearLabelText(e.Labs.Title2(2))
+  ChartHelpers.ClearLabelText(e.Labs.Title1(3))
+  ChartHelpers.ClearLabelText(e.Labs.Title2(3))
+  ChartHelpers.ClearLabelText(e.Labs.Title1(0))
+  ChartHelpers.ClearLabelText(e.Labs.Title2(0))
+  ChartHelpers.ClearLabelText(e.Labs.Title1(1))
+  ChartHelpers.ClearLabelText(e.Labs.Title2(1))
+  ChartHelpers.ClearLabelText(e.GradientLegend.Title) ' & Gradient title
 
   For fi = 1 To e.Labs.NumComments
-    ChartHelpers.TitleFormatFinal(e.Labs.Comments(fi))
+    ChartHelpers.ClearLabelText(e.Labs.Comments(fi))
   Next fi
-  ChartHelpers.TitleFormatFinal(e.Legend.Label)
-  ChartHelpers.TitleFormatFinal(e.Legend.Label2)
+  ChartHelpers.ClearLabelText(e.Legend.Label)
+  ChartHelpers.ClearLabelText(e.Legend.Label2)
 
 End Sub
 

@@ -702,23 +702,23 @@ Partial Friend Module KMPlotHelpers
 
         ' This runs after the Graphics and metafile are disposed, and only when drawing finished
         ' without an early exit.
-        ChartHelpers.FormatLabelFont(L.Axis(2).Label)
-        ChartHelpers.FormatLabelFont(L.Axis(3).Label)
-        ChartHelpers.FormatLabelFont(L.Axis(0).Label)
-        ChartHelpers.FormatLabelFont(L.Axis(1).Label)
-        ChartHelpers.FormatLabelFont(L.Labs.Title1(2))
-        ChartHelpers.FormatLabelFont(L.Labs.Title2(2))
-        ChartHelpers.FormatLabelFont(L.Labs.Title1(3))
-        ChartHelpers.FormatLabelFont(L.Labs.Title2(3))
-        ChartHelpers.FormatLabelFont(L.Labs.Title1(0))
-        ChartHelpers.FormatLabelFont(L.Labs.Title2(0))
-        ChartHelpers.FormatLabelFont(L.Labs.Title1(1))
-        ChartHelpers.FormatLabelFont(L.Labs.Title2(1))
+        ChartHelpers.ClearLabelText(L.Axis(2).Label)
+        ChartHelpers.ClearLabelText(L.Axis(3).Label)
+        ChartHelpers.ClearLabelText(L.Axis(0).Label)
+        ChartHelpers.ClearLabelText(L.Axis(1).Label)
+        ChartHelpers.ClearLabelText(L.Labs.Title1(2))
+        ChartHelpers.ClearLabelText(L.Labs.Title2(2))
+        ChartHelpers.ClearLabelText(L.Labs.Title1(3))
+        ChartHelpers.ClearLabelText(L.Labs.Title2(3))
+        ChartHelpers.ClearLabelText(L.Labs.Title1(0))
+        ChartHelpers.ClearLabelText(L.Labs.Title2(0))
+        ChartHelpers.ClearLabelText(L.Labs.Title1(1))
+        ChartHelpers.ClearLabelText(L.Labs.Title2(1))
         For iLine = 1 To L.Labs.NumComments
-            ChartHelpers.FormatLabelFont(L.Labs.Comments(iLine))
+            ChartHelpers.ClearLabelText(L.Labs.Comments(iLine))
         Next iLine
-        ChartHelpers.FormatLabelFont(L.Legend.Label)
-        ChartHelpers.FormatLabelFont(L.Legend.Label2)
+        ChartHelpers.ClearLabelText(L.Legend.Label)
+        ChartHelpers.ClearLabelText(L.Legend.Label2)
     End Sub
 End Module
 End Namespace

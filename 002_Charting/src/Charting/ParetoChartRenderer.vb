@@ -476,10 +476,10 @@ Friend Module ParetoChartRenderer
                 chart.Axis(chart.Meta.HiNum).Slope = chart.Meta.Slope(yIndex)
                 If worker.CancellationPending Then Exit Sub
 
-                LineRenderer.DrawAxisElement(-1, chart.Axis(chart.Meta.LoVert), chart.Meta, canvas)
-                LineRenderer.DrawAxisElement(-1, chart.Axis(chart.Meta.HiVert), chart.Meta, canvas)
-                LineRenderer.DrawAxisElement(-1, chart.Axis(chart.Meta.HiHort), chart.Meta, canvas)
-                LineRenderer.DrawAxisElement(-1, chart.Axis(chart.Meta.LoHort), chart.Meta, canvas)
+                LineRenderer.DrawAxisPart(-1, chart.Axis(chart.Meta.LoVert), chart.Meta, canvas)
+                LineRenderer.DrawAxisPart(-1, chart.Axis(chart.Meta.HiVert), chart.Meta, canvas)
+                LineRenderer.DrawAxisPart(-1, chart.Axis(chart.Meta.HiHort), chart.Meta, canvas)
+                LineRenderer.DrawAxisPart(-1, chart.Axis(chart.Meta.LoHort), chart.Meta, canvas)
                 ' SetBarValues copies the axis Minimum and Maximum into BarS, so it must follow
                 ' the axis scaling above.
                 BarChartRenderer.BuildBarChartOrder(chart)
@@ -508,19 +508,19 @@ Friend Module ParetoChartRenderer
 
                     Select Case part
                         Case 0 'Axis Titles
-                            ChartHelpers.DrawHorizontalTitle(chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.iPlot(loVertIdx), chart.Meta.iPlot(hiVertIdx), chart.Meta.Title1(hiHortIdx), hiHortIdx, chart.Labs.Title1(hiHortIdx), canvas)
-                            ChartHelpers.DrawHorizontalTitle(chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.iPlot(loVertIdx), chart.Meta.iPlot(hiVertIdx), chart.Meta.Title2(hiHortIdx), hiHortIdx, chart.Labs.Title2(hiHortIdx), canvas)
-                            ChartHelpers.DrawHorizontalTitle(chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.iPlot(loVertIdx), chart.Meta.iPlot(hiVertIdx), chart.Meta.Title1(loHortIdx), loHortIdx, chart.Labs.Title1(loHortIdx), canvas)
-                            ChartHelpers.DrawHorizontalTitle(chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.iPlot(loVertIdx), chart.Meta.iPlot(hiVertIdx), chart.Meta.Title2(loHortIdx), loHortIdx, chart.Labs.Title2(loHortIdx), canvas)
-                            ChartHelpers.DrawVerticalTitle(chart.Meta.Title1(loVertIdx), chart.Meta.AxisLoc(hiHortIdx), chart.Meta.AxisLoc(loHortIdx), loVertIdx, chart.Labs.Title1(loVertIdx), canvas)
-                            ChartHelpers.DrawVerticalTitle(chart.Meta.Title2(loVertIdx), chart.Meta.AxisLoc(hiHortIdx), chart.Meta.AxisLoc(loHortIdx), loVertIdx, chart.Labs.Title2(loVertIdx), canvas)
-                            ChartHelpers.DrawVerticalTitle(chart.Meta.Title1(hiVertIdx), chart.Meta.AxisLoc(hiHortIdx), chart.Meta.AxisLoc(loHortIdx), hiVertIdx, chart.Labs.Title1(hiVertIdx), canvas)
-                            ChartHelpers.DrawVerticalTitle(chart.Meta.Title2(hiVertIdx), chart.Meta.AxisLoc(hiHortIdx), chart.Meta.AxisLoc(loHortIdx), hiVertIdx, chart.Labs.Title2(hiVertIdx), canvas)
+                            ChartHelpers.PlaceTitle(chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.iPlot(loVertIdx), chart.Meta.iPlot(hiVertIdx), chart.Meta.Title1(hiHortIdx), hiHortIdx, chart.Labs.Title1(hiHortIdx), canvas)
+                            ChartHelpers.PlaceTitle(chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.iPlot(loVertIdx), chart.Meta.iPlot(hiVertIdx), chart.Meta.Title2(hiHortIdx), hiHortIdx, chart.Labs.Title2(hiHortIdx), canvas)
+                            ChartHelpers.PlaceTitle(chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.iPlot(loVertIdx), chart.Meta.iPlot(hiVertIdx), chart.Meta.Title1(loHortIdx), loHortIdx, chart.Labs.Title1(loHortIdx), canvas)
+                            ChartHelpers.PlaceTitle(chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.iPlot(loVertIdx), chart.Meta.iPlot(hiVertIdx), chart.Meta.Title2(loHortIdx), loHortIdx, chart.Labs.Title2(loHortIdx), canvas)
+                            ChartHelpers.DrawTitle(chart.Meta.Title1(loVertIdx), chart.Meta.AxisLoc(hiHortIdx), chart.Meta.AxisLoc(loHortIdx), loVertIdx, chart.Labs.Title1(loVertIdx), canvas)
+                            ChartHelpers.DrawTitle(chart.Meta.Title2(loVertIdx), chart.Meta.AxisLoc(hiHortIdx), chart.Meta.AxisLoc(loHortIdx), loVertIdx, chart.Labs.Title2(loVertIdx), canvas)
+                            ChartHelpers.DrawTitle(chart.Meta.Title1(hiVertIdx), chart.Meta.AxisLoc(hiHortIdx), chart.Meta.AxisLoc(loHortIdx), hiVertIdx, chart.Labs.Title1(hiVertIdx), canvas)
+                            ChartHelpers.DrawTitle(chart.Meta.Title2(hiVertIdx), chart.Meta.AxisLoc(hiHortIdx), chart.Meta.AxisLoc(loHortIdx), hiVertIdx, chart.Labs.Title2(hiVertIdx), canvas)
                         Case 1 'Axis Label
-                            ChartHelpers.DrawHorizontalTitle(chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.AxisLabelLoc(hiHortIdx), chart.Meta.HiHort, chart.Axis(chart.Meta.HiHort).Label, canvas)
-                            ChartHelpers.DrawHorizontalTitle(chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.AxisLabelLoc(loHortIdx), chart.Meta.LoHort, chart.Axis(chart.Meta.LoHort).Label, canvas)
-                            ChartHelpers.DrawVerticalTitle(chart.Meta.AxisLabelLoc(loVertIdx), chart.Meta.AxisLoc(hiHortIdx), chart.Meta.AxisLoc(loHortIdx), chart.Meta.LoVert, chart.Axis(chart.Meta.LoVert).Label, canvas)
-                            ChartHelpers.DrawVerticalTitle(chart.Meta.AxisLabelLoc(hiVertIdx), chart.Meta.AxisLoc(hiHortIdx), chart.Meta.AxisLoc(loHortIdx), chart.Meta.HiVert, chart.Axis(chart.Meta.HiVert).Label, canvas)
+                            ChartHelpers.PlaceTitle(chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.AxisLabelLoc(hiHortIdx), chart.Meta.HiHort, chart.Axis(chart.Meta.HiHort).Label, canvas)
+                            ChartHelpers.PlaceTitle(chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.AxisLabelLoc(loHortIdx), chart.Meta.LoHort, chart.Axis(chart.Meta.LoHort).Label, canvas)
+                            ChartHelpers.DrawTitle(chart.Meta.AxisLabelLoc(loVertIdx), chart.Meta.AxisLoc(hiHortIdx), chart.Meta.AxisLoc(loHortIdx), chart.Meta.LoVert, chart.Axis(chart.Meta.LoVert).Label, canvas)
+                            ChartHelpers.DrawTitle(chart.Meta.AxisLabelLoc(hiVertIdx), chart.Meta.AxisLoc(hiHortIdx), chart.Meta.AxisLoc(loHortIdx), chart.Meta.HiVert, chart.Axis(chart.Meta.HiVert).Label, canvas)
 
                         Case 2 'Vertical Grid Lines
                             ' The high axis's grid wins. The low axis only draws its grid when the
@@ -529,11 +529,11 @@ Friend Module ParetoChartRenderer
                             showGrid = False
                             If chart.Axis(chart.Meta.HiHort).GridMajor.Active <> 0 Then showGrid = True
                             If chart.Axis(chart.Meta.HiHort).GridMinor.Active <> 0 Then showGrid = True
-                            If showGrid Then LineRenderer.DrawAxisElement(2, chart.Axis(chart.Meta.HiHort), chart.Meta, canvas)
+                            If showGrid Then LineRenderer.DrawAxisPart(2, chart.Axis(chart.Meta.HiHort), chart.Meta, canvas)
                             If Not showGrid Then
                                 If chart.Axis(chart.Meta.LoHort).GridMajor.Active <> 0 Then showGrid = True
                                 If chart.Axis(chart.Meta.LoHort).GridMinor.Active <> 0 Then showGrid = True
-                                If showGrid Then LineRenderer.DrawAxisElement(2, chart.Axis(chart.Meta.LoHort), chart.Meta, canvas)
+                                If showGrid Then LineRenderer.DrawAxisPart(2, chart.Axis(chart.Meta.LoHort), chart.Meta, canvas)
                             End If
                             LineRenderer.DrawRotatedExtraLines(0, chart.Meta, chart.NumExtraLines, chart.ExtraLines, chart.ExtraLineAddEnds, chart.Axis(chart.Meta.LoVert), chart.Axis(chart.Meta.HiHort), canvas)
 
@@ -541,17 +541,17 @@ Friend Module ParetoChartRenderer
                             showGridH = False
                             If chart.Axis(chart.Meta.LoVert).GridMajor.Active <> 0 Then showGridH = True
                             If chart.Axis(chart.Meta.LoVert).GridMinor.Active <> 0 Then showGridH = True
-                            If showGridH Then LineRenderer.DrawAxisElement(3, chart.Axis(chart.Meta.LoVert), chart.Meta, canvas)
+                            If showGridH Then LineRenderer.DrawAxisPart(3, chart.Axis(chart.Meta.LoVert), chart.Meta, canvas)
                             If Not showGridH Then
                                 If chart.Axis(chart.Meta.HiVert).GridMajor.Active <> 0 Then showGridH = True
                                 If chart.Axis(chart.Meta.HiVert).GridMinor.Active <> 0 Then showGridH = True
-                                If showGridH Then LineRenderer.DrawAxisElement(3, chart.Axis(chart.Meta.HiVert), chart.Meta, canvas)
+                                If showGridH Then LineRenderer.DrawAxisPart(3, chart.Axis(chart.Meta.HiVert), chart.Meta, canvas)
                             End If
                             LineRenderer.DrawRotatedExtraLines(1, chart.Meta, chart.NumExtraLines, chart.ExtraLines, chart.ExtraLineAddEnds, chart.Axis(chart.Meta.LoVert), chart.Axis(chart.Meta.HiHort), canvas)
 
                         Case 4 'Graph Border
-                            If chart.Axis(chart.Meta.HiHort).Line.Active = 1 Then LineRenderer.DrawAxisElement(4, chart.Axis(chart.Meta.HiHort), chart.Meta, canvas)
-                            If chart.Axis(chart.Meta.LoHort).Line.Active = 1 Then LineRenderer.DrawAxisElement(4, chart.Axis(chart.Meta.LoHort), chart.Meta, canvas)
+                            If chart.Axis(chart.Meta.HiHort).Line.Active = 1 Then LineRenderer.DrawAxisPart(4, chart.Axis(chart.Meta.HiHort), chart.Meta, canvas)
+                            If chart.Axis(chart.Meta.LoHort).Line.Active = 1 Then LineRenderer.DrawAxisPart(4, chart.Axis(chart.Meta.LoHort), chart.Meta, canvas)
 
                         Case 5 'Reference Lines
                             If chart.Axis(chart.Meta.HiHort).Ref.Active <> 0 Then AxisGeometry.DrawReferenceLines(chart.Axis(chart.Meta.HiHort), canvas)
@@ -561,15 +561,15 @@ Friend Module ParetoChartRenderer
                             showTicks = False
                             If chart.Axis(chart.Meta.HiHort).TickMajor.Active <> 0 Then showTicks = True
                             If chart.Axis(chart.Meta.HiHort).TickMinor.Active <> 0 Then showTicks = True
-                            If showTicks Then LineRenderer.DrawAxisElement(6, chart.Axis(chart.Meta.HiHort), chart.Meta, canvas)
+                            If showTicks Then LineRenderer.DrawAxisPart(6, chart.Axis(chart.Meta.HiHort), chart.Meta, canvas)
                             showTicks = False
                             If chart.Axis(chart.Meta.LoHort).TickMajor.Active <> 0 Then showTicks = True
                             If chart.Axis(chart.Meta.LoHort).TickMinor.Active <> 0 Then showTicks = True
-                            LineRenderer.DrawAxisElement(6, chart.Axis(chart.Meta.LoHort), chart.Meta, canvas)
+                            LineRenderer.DrawAxisPart(6, chart.Axis(chart.Meta.LoHort), chart.Meta, canvas)
 
                         Case 7 'Vertical Axis Lines
-                            If chart.Axis(chart.Meta.LoVert).Line.Active = 1 Then LineRenderer.DrawAxisElement(7, chart.Axis(chart.Meta.LoVert), chart.Meta, canvas)
-                            If chart.Axis(chart.Meta.HiVert).Line.Active = 1 Then LineRenderer.DrawAxisElement(7, chart.Axis(chart.Meta.HiVert), chart.Meta, canvas)
+                            If chart.Axis(chart.Meta.LoVert).Line.Active = 1 Then LineRenderer.DrawAxisPart(7, chart.Axis(chart.Meta.LoVert), chart.Meta, canvas)
+                            If chart.Axis(chart.Meta.HiVert).Line.Active = 1 Then LineRenderer.DrawAxisPart(7, chart.Axis(chart.Meta.HiVert), chart.Meta, canvas)
 
                         Case 8 'Vertical Axis Ref Lines
                             If chart.Axis(chart.Meta.LoVert).Ref.Active <> 0 Then AxisGeometry.DrawReferenceLines(chart.Axis(chart.Meta.LoVert), canvas)
@@ -579,11 +579,11 @@ Friend Module ParetoChartRenderer
                             showTicksV = False
                             If chart.Axis(chart.Meta.LoVert).TickMajor.Active <> 0 Then showTicksV = True
                             If chart.Axis(chart.Meta.LoVert).TickMinor.Active <> 0 Then showTicksV = True
-                            If showTicksV Then LineRenderer.DrawAxisElement(9, chart.Axis(chart.Meta.LoVert), chart.Meta, canvas)
+                            If showTicksV Then LineRenderer.DrawAxisPart(9, chart.Axis(chart.Meta.LoVert), chart.Meta, canvas)
                             showTicksV = False
                             If chart.Axis(chart.Meta.HiVert).TickMajor.Active <> 0 Then showTicksV = True
                             If chart.Axis(chart.Meta.HiVert).TickMinor.Active <> 0 Then showTicksV = True
-                            If showTicksV Then LineRenderer.DrawAxisElement(9, chart.Axis(chart.Meta.HiVert), chart.Meta, canvas)
+                            If showTicksV Then LineRenderer.DrawAxisPart(9, chart.Axis(chart.Meta.HiVert), chart.Meta, canvas)
 
                         Case 11, 12, 13, 14 'Bars (11), bar borders (12), cumulative line (13), symbols (14)
                             DrawParetoBars(part, chart, canvas)

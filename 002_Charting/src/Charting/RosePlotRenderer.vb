@@ -307,14 +307,14 @@ Partial Module RosePlotRenderer
                             End If
                             DrawInteriorBins(layer, validData, plot, canvas, worker)
                         Case 0
-                            ChartHelpers.DrawHorizontalTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(2), 2, plot.Labs.Title1(2), canvas)
-                            ChartHelpers.DrawHorizontalTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(2), 2, plot.Labs.Title2(2), canvas)
-                            ChartHelpers.DrawHorizontalTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(3), 3, plot.Labs.Title1(3), canvas)
-                            ChartHelpers.DrawHorizontalTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(3), 3, plot.Labs.Title2(3), canvas)
-                            ChartHelpers.DrawVerticalTitle(plot.Meta.Title1(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Labs.Title1(0), canvas)
-                            ChartHelpers.DrawVerticalTitle(plot.Meta.Title2(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Labs.Title2(0), canvas)
-                            ChartHelpers.DrawVerticalTitle(plot.Meta.Title1(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Labs.Title1(1), canvas)
-                            ChartHelpers.DrawVerticalTitle(plot.Meta.Title2(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Labs.Title2(1), canvas)
+                            ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(2), 2, plot.Labs.Title1(2), canvas)
+                            ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(2), 2, plot.Labs.Title2(2), canvas)
+                            ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(3), 3, plot.Labs.Title1(3), canvas)
+                            ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(3), 3, plot.Labs.Title2(3), canvas)
+                            ChartHelpers.DrawTitle(plot.Meta.Title1(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Labs.Title1(0), canvas)
+                            ChartHelpers.DrawTitle(plot.Meta.Title2(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Labs.Title2(0), canvas)
+                            ChartHelpers.DrawTitle(plot.Meta.Title1(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Labs.Title1(1), canvas)
+                            ChartHelpers.DrawTitle(plot.Meta.Title2(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Labs.Title2(1), canvas)
                         Case 4
                             For drawCommentIndex = 1 To plot.Labs.NumComments
                                 LineRenderer.DrawValueLabel(False, plot.Labs.Comments(drawCommentIndex), plot.Axis(0), plot.Axis(3), plot.Meta, canvas)
@@ -360,23 +360,23 @@ Partial Module RosePlotRenderer
         End Using
         ' Labels are restored after the metafile and graphics are disposed. This undoes the text
         ' substitution made by BuildLabelText.
-        ChartHelpers.RestoreLabelText(plot.Axis(2).Label)
-        ChartHelpers.RestoreLabelText(plot.Axis(3).Label)
-        ChartHelpers.RestoreLabelText(plot.Axis(0).Label)
-        ChartHelpers.RestoreLabelText(plot.Axis(1).Label)
-        ChartHelpers.RestoreLabelText(plot.Labs.Title1(2))
-        ChartHelpers.RestoreLabelText(plot.Labs.Title2(2))
-        ChartHelpers.RestoreLabelText(plot.Labs.Title1(3))
-        ChartHelpers.RestoreLabelText(plot.Labs.Title2(3))
-        ChartHelpers.RestoreLabelText(plot.Labs.Title1(0))
-        ChartHelpers.RestoreLabelText(plot.Labs.Title2(0))
-        ChartHelpers.RestoreLabelText(plot.Labs.Title1(1))
-        ChartHelpers.RestoreLabelText(plot.Labs.Title2(1))
+        ChartHelpers.ClearLabelText(plot.Axis(2).Label)
+        ChartHelpers.ClearLabelText(plot.Axis(3).Label)
+        ChartHelpers.ClearLabelText(plot.Axis(0).Label)
+        ChartHelpers.ClearLabelText(plot.Axis(1).Label)
+        ChartHelpers.ClearLabelText(plot.Labs.Title1(2))
+        ChartHelpers.ClearLabelText(plot.Labs.Title2(2))
+        ChartHelpers.ClearLabelText(plot.Labs.Title1(3))
+        ChartHelpers.ClearLabelText(plot.Labs.Title2(3))
+        ChartHelpers.ClearLabelText(plot.Labs.Title1(0))
+        ChartHelpers.ClearLabelText(plot.Labs.Title2(0))
+        ChartHelpers.ClearLabelText(plot.Labs.Title1(1))
+        ChartHelpers.ClearLabelText(plot.Labs.Title2(1))
         For restoreIndex = 1 To plot.Labs.NumComments
-            ChartHelpers.RestoreLabelText(plot.Labs.Comments(restoreIndex))
+            ChartHelpers.ClearLabelText(plot.Labs.Comments(restoreIndex))
         Next restoreIndex
-        ChartHelpers.RestoreLabelText(plot.Legend.Label)
-        ChartHelpers.RestoreLabelText(plot.Legend.Label2)
+        ChartHelpers.ClearLabelText(plot.Legend.Label)
+        ChartHelpers.ClearLabelText(plot.Legend.Label2)
     End Sub
     ''' <summary>
     ''' Draws user-placed extra symbols. A symbol is drawn only when it is active and both of its
