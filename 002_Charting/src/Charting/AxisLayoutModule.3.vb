@@ -237,8 +237,8 @@ Partial Module AxisLayoutModule
             Dim legendBottom As Integer, legendRight As Integer = plot.Legend.Left + plot.Legend.Width
             legendBottom = plot.Legend.Top + plot.Legend.Height
             ' The fill goes first so the frame is drawn over it.
-            If plot.Legend.ShowFill Then LineRenderer.FillArea(plot.Legend.Transparency, plot.Legend.Fill, legendLeft, legendRight, plot.Legend.Top, legendBottom, gr)
-            If plot.Legend.ShowFrame Then LineRenderer.DrawFrame(plot.Legend.Frame, legendLeft, legendRight, plot.Legend.Top, legendBottom, gr)
+            If plot.Legend.ShowFill Then LineRenderer.FillLegendArea(plot.Legend.Transparency, plot.Legend.Fill, legendLeft, legendRight, plot.Legend.Top, legendBottom, gr)
+            If plot.Legend.ShowFrame Then LineRenderer.DrawLegendFrame(plot.Legend.Frame, legendLeft, legendRight, plot.Legend.Top, legendBottom, gr)
             ' Sections are laid out before entries are drawn into them.
             LegendLayout.LayoutLegendSections(3, plot.Legend, gr)
             DrawLegendEntries(3, plot, gr)
@@ -339,8 +339,8 @@ Partial Module AxisLayoutModule
     Private Sub SyncAxisVisibility(ByRef plot As QCPlotType)
         ' Axis(3) flags pair with ShowAxis 0 and 1, and Axis(0) flags with ShowAxis 3 and 2, in
         ' that argument order.
-        ChartAxisHelpers.SyncAxisFlags(plot.Axis(3).Line.Active, plot.Axis(3).Ref.Active, plot.Meta.ShowAxis(0), plot.Meta.ShowAxis(1))
-        ChartAxisHelpers.SyncAxisFlags(plot.Axis(0).Line.Active, plot.Axis(0).Ref.Active, plot.Meta.ShowAxis(3), plot.Meta.ShowAxis(2))
+        ChartAxisHelpers.DoubleLineAxisAdj(plot.Axis(3).Line.Active, plot.Axis(3).Ref.Active, plot.Meta.ShowAxis(0), plot.Meta.ShowAxis(1))
+        ChartAxisHelpers.DoubleLineAxisAdj(plot.Axis(0).Line.Active, plot.Axis(0).Ref.Active, plot.Meta.ShowAxis(3), plot.Meta.ShowAxis(2))
     End Sub
 End Module
 End Namespace

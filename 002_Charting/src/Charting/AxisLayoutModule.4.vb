@@ -29,8 +29,8 @@ Partial Module AxisLayoutModule
 
             ' FINISH DRAWING THE TITLES SHARING THE BOTTOM
             .Meta.AxisLoc(2) = .PD.Margin(2)
-            AxisRangeCalculator.FormatLabel(.Meta.AxisLoc(2), .Meta.Title1(2), e, .Labs.Title1(2))
-            AxisRangeCalculator.FormatLabel(.Meta.AxisLoc(2), .Meta.Title2(2), e, .Labs.Title2(2))
+            AxisRangeCalculator.ReserveLabelSpace(.Meta.AxisLoc(2), .Meta.Title1(2), e, .Labs.Title1(2))
+            AxisRangeCalculator.ReserveLabelSpace(.Meta.AxisLoc(2), .Meta.Title2(2), e, .Labs.Title2(2))
 
             ' Finish drawing the legend when it is located at the bottom
 
@@ -53,7 +53,7 @@ Partial Module AxisLayoutModule
             End If
 XXX:
             ' FORMAT THE LABEL
-            AxisRangeCalculator.FormatLabel(.Meta.AxisLoc(2), .Meta.AxisLabelLoc(2), e, .Axis(2).Label)
+            AxisRangeCalculator.ReserveLabelSpace(.Meta.AxisLoc(2), .Meta.AxisLabelLoc(2), e, .Axis(2).Label)
 
             ' SPACE FOR THE REFERENCE LINE AXIS LABEL IF VALID
             With .Axis(2)
@@ -141,7 +141,7 @@ XXX:
             End With
 
             ' FORMAT THE AXIS LABEL
-            AxisRangeCalculator.FormatLabel(TopLoc, .Meta.AxisLabelLoc(3), e, .Axis(3).Label)
+            AxisRangeCalculator.ReserveLabelSpace(TopLoc, .Meta.AxisLabelLoc(3), e, .Axis(3).Label)
 
             ' Finish drawing the legend when it is located at the top
 
@@ -158,8 +158,8 @@ XXX:
                 TopLoc += .Legend.Height + .Legend.Margin(3)
             End If
 XX:
-            AxisRangeCalculator.FormatLabel(TopLoc, .Meta.Title1(3), e, .Labs.Title1(3))
-            AxisRangeCalculator.FormatLabel(TopLoc, .Meta.Title2(3), e, .Labs.Title2(3))
+            AxisRangeCalculator.ReserveLabelSpace(TopLoc, .Meta.Title1(3), e, .Labs.Title1(3))
+            AxisRangeCalculator.ReserveLabelSpace(TopLoc, .Meta.Title2(3), e, .Labs.Title2(3))
 
             ' SAVE THE TOP OF THE PLOT AND THE TOTAL HEIGHT
             .Meta.iPlot(3) = TopLoc
@@ -173,8 +173,8 @@ XX:
             .Meta.iPlot(0) = .Meta.AxisLoc(0)
 
             ' Finish drawing the titles sharing the left
-            AxisRangeCalculator.FormatLabel(.Meta.AxisLoc(0), .Meta.Title1(0), e, .Labs.Title1(0))
-            AxisRangeCalculator.FormatLabel(.Meta.AxisLoc(0), .Meta.Title2(0), e, .Labs.Title2(0))
+            AxisRangeCalculator.ReserveLabelSpace(.Meta.AxisLoc(0), .Meta.Title1(0), e, .Labs.Title1(0))
+            AxisRangeCalculator.ReserveLabelSpace(.Meta.AxisLoc(0), .Meta.Title2(0), e, .Labs.Title2(0))
 
             ' Finish drawing the legend when it is located at the left
 
@@ -207,7 +207,7 @@ YY:
                     ' SPACE FOR MARGIN BELOW
                     .Meta.AxisLoc(0) += LeftLabWidth + .Axis(0).Label.MarginBelow(LayType)
                 Else
-                    AxisRangeCalculator.FormatLabel(.Meta.AxisLoc(0), .Meta.AxisLabelLoc(0), e, .Axis(0).Label)
+                    AxisRangeCalculator.ReserveLabelSpace(.Meta.AxisLoc(0), .Meta.AxisLabelLoc(0), e, .Axis(0).Label)
                 End If
             End If
 
@@ -304,7 +304,7 @@ YY:
                     .Meta.AxisLabelLoc(1) = RightLoc
                     RightLoc += RightLabWidth + .Axis(1).Label.MarginBelow(LayType)
                 Else
-                    AxisRangeCalculator.FormatLabel(RightLoc, .Meta.AxisLabelLoc(1), e, .Axis(1).Label)
+                    AxisRangeCalculator.ReserveLabelSpace(RightLoc, .Meta.AxisLabelLoc(1), e, .Axis(1).Label)
                 End If
             End If
 
@@ -331,8 +331,8 @@ YY:
                 RightLoc += .Legend.Width + .Legend.Margin(1)
             End If
 ZZ:
-            AxisRangeCalculator.FormatLabel(RightLoc, .Meta.Title1(1), e, .Labs.Title1(1))
-            AxisRangeCalculator.FormatLabel(RightLoc, .Meta.Title2(1), e, .Labs.Title2(1))
+            AxisRangeCalculator.ReserveLabelSpace(RightLoc, .Meta.Title1(1), e, .Labs.Title1(1))
+            AxisRangeCalculator.ReserveLabelSpace(RightLoc, .Meta.Title2(1), e, .Labs.Title2(1))
 
             ' OTRL is absent from every outside list above, so it reserves no margin and is
             ' centred over the data area in both directions. When the legend is larger than the

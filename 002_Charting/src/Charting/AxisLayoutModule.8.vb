@@ -25,11 +25,11 @@ Partial Module AxisLayoutModule
             ShowMeanSymbols = _YesNo.Yes
             ' In-control and out-of-control points use the same shape, so color is the only thing
             ' that tells them apart.
-            LineRenderer.SetSymbol(InControlSymbol, _SymbolShapes.UpTriangle, Color.Green)
+            LineRenderer.InitializeSymbol(InControlSymbol, _SymbolShapes.UpTriangle, Color.Green)
 
             'Out of Control symbol
 
-            LineRenderer.SetSymbol(OutofControlSymbol, _SymbolShapes.UpTriangle, Color.Red)
+            LineRenderer.InitializeSymbol(OutofControlSymbol, _SymbolShapes.UpTriangle, Color.Red)
 
             ' Raw data symbols start hidden. RawDataSymbol is still styled below, so switching
             ' them on needs no further setup.

@@ -25,7 +25,7 @@ Partial Friend Module AxisLayoutModule
 
             Dim I As Integer = 0
 
-            ChartHelpers.InitAxes(3, Axis)
+            ChartHelpers.InitializeAxes(3, Axis)
             ' Each grid-line array holds two entries, 0 and 1. Only GridLineStage(0) is ever
             ' stored in the text.
             ReDim GridLine1(1), GridLine2(1), GridLineStage(1)
@@ -123,7 +123,7 @@ Partial Friend Module AxisLayoutModule
                     .PlotLine.Parse(s(I))
 
                     I += 1
-                    .PlotLineShade.Parse(s(I))
+                    .PlotLineShade.ParseText(s(I))
 
 
                 End With

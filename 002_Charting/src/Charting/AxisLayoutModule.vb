@@ -298,10 +298,10 @@ Partial Module AxisLayoutModule
                 Call LineRenderer.ApplyAxisLabelFormats(plot.Axis, plotIn.SPL.Labels)
                 plot.LineValLabs.Format.VarDataType = plotIn.SPL.Labels.YVarDataType
                 '11.WRITE AXIS LABELS AND TICK LABELS.
-                Call LineRenderer.MeasureAxisLabels(plot.Axis(0), Grf, 0)
-                Call LineRenderer.MeasureAxisLabels(plot.Axis(1), Grf, 0)
-                Call LineRenderer.MeasureAxisLabels(plot.Axis(3), Grf, 0)
-                Call LineRenderer.MeasureAxisLabels(plot.Axis(2), Grf, 0)
+                Call LineRenderer.FindAxisOrigin(plot.Axis(0), Grf, 0)
+                Call LineRenderer.FindAxisOrigin(plot.Axis(1), Grf, 0)
+                Call LineRenderer.FindAxisOrigin(plot.Axis(3), Grf, 0)
+                Call LineRenderer.FindAxisOrigin(plot.Axis(2), Grf, 0)
                 If plot.XDisplayIndexes Then
                     Call MeasureRefLabels(plot.Axis(3), plotData(1), Grf, labelIndex)
                     Call MeasureRefLabels(plot.Axis(2), plotData(1), Grf, labelIndex)
@@ -310,7 +310,7 @@ Partial Module AxisLayoutModule
                 ' receive GridLineStage(0).
                 plot.GridLineStage(0).Txt = plotIn.StageString
                 '14.SHOW EXTRA LINES AND BACKGROUND FILL.
-                Call AxisRangeCalculator.AddGridExtraLines(plot.NumExtraLines, plot.ExtraLines, plot.ExtraLineAddEnds, plot.GridLine1(0), plot.GridLine2(0), plot.GridLineStage(0), plot.GridLine1(1), plot.GridLine2(1))
+                Call AxisRangeCalculator.InitExtraLines(plot.NumExtraLines, plot.ExtraLines, plot.ExtraLineAddEnds, plot.GridLine1(0), plot.GridLine2(0), plot.GridLineStage(0), plot.GridLine1(1), plot.GridLine2(1))
                 'SHOW LEGEND IF THE LINE TYPES ARE PRESENT.
                 If plot.ActiveLines.Contains(1) Then
                     If plot.ShowMeanSymbols Then
@@ -358,10 +358,10 @@ Partial Module AxisLayoutModule
                 ' and the axis locations.
                 Call ArrangePlotMargins(plot, Grf)
                 If plot.PD.ShowBackgroundFill Then
-                    Call LineRenderer.FillArea(plot.PD.BackgroundTransparency, plot.PD.BackgroundFill, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, Grf)
+                    Call LineRenderer.FillLegendArea(plot.PD.BackgroundTransparency, plot.PD.BackgroundFill, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, Grf)
                 End If
                 If plot.PD.ShowBackgroundFrame Then
-                    Call LineRenderer.DrawFrame(plot.PD.BackgroundFrame, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, Grf)
+                    Call LineRenderer.DrawLegendFrame(plot.PD.BackgroundFrame, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, Grf)
                 End If
                 ' The interior fill is the axis box widened by the extensions. Example:
                 ' AxisLoc(0)=100 and iExtend(0)=5 give fillX1=95. Vertically, iExtend(3) widens
@@ -371,7 +371,7 @@ Partial Module AxisLayoutModule
                 fillY1 = plot.Meta.AxisLoc(2) - plot.Meta.iExtend(3)
                 fillY2 = plot.Meta.AxisLoc(3) + plot.Meta.iExtend(2)
                 If plot.PD.ShowInteriorFill Then
-                    Call LineRenderer.FillArea(plot.PD.InteriorTransparency, plot.PD.InteriorFill, fillX1, fillX2, fillY1, fillY2, Grf)
+                    Call LineRenderer.FillLegendArea(plot.PD.InteriorTransparency, plot.PD.InteriorFill, fillX1, fillX2, fillY1, fillY2, Grf)
                 End If
                 '17.READ MIN AND MAX AXIS VARIABLES AND THEN COMPUTE THE MIN AND MAX
                 'AXIS VALUES IN PLOTTING UNITS. FILL THE PARAMETER ARRAYS WITH AXIS
@@ -508,19 +508,19 @@ Partial Module AxisLayoutModule
                         Case 14
                             If plot.ShowRawDataSymbols = Enums._YesNo.Yes Then Call DrawPlotLines(orderItem, plotData, plot, Grf, worker)
                         Case 0 'TITLES.
-                            Call ChartHelpers.DrawHorizontalText(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(2), 2, plot.Labs.Title1(2), Grf)
-                            Call ChartHelpers.DrawHorizontalText(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(2), 2, plot.Labs.Title2(2), Grf)
-                            Call ChartHelpers.DrawHorizontalText(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(3), 3, plot.Labs.Title1(3), Grf)
-                            Call ChartHelpers.DrawHorizontalText(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(3), 3, plot.Labs.Title2(3), Grf)
-                            Call ChartHelpers.DrawVerticalText(plot.Meta.Title1(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Labs.Title1(0), Grf)
-                            Call ChartHelpers.DrawVerticalText(plot.Meta.Title2(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Labs.Title2(0), Grf)
-                            Call ChartHelpers.DrawVerticalText(plot.Meta.Title1(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Labs.Title1(1), Grf)
-                            Call ChartHelpers.DrawVerticalText(plot.Meta.Title2(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Labs.Title2(1), Grf)
+                            Call ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(2), 2, plot.Labs.Title1(2), Grf)
+                            Call ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(2), 2, plot.Labs.Title2(2), Grf)
+                            Call ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(3), 3, plot.Labs.Title1(3), Grf)
+                            Call ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(3), 3, plot.Labs.Title2(3), Grf)
+                            Call ChartHelpers.DrawTitle(plot.Meta.Title1(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Labs.Title1(0), Grf)
+                            Call ChartHelpers.DrawTitle(plot.Meta.Title2(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Labs.Title2(0), Grf)
+                            Call ChartHelpers.DrawTitle(plot.Meta.Title1(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Labs.Title1(1), Grf)
+                            Call ChartHelpers.DrawTitle(plot.Meta.Title2(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Labs.Title2(1), Grf)
                         Case 1 'AXIS LABELS.
-                            Call ChartHelpers.DrawHorizontalText(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.AxisLabelLoc(2), 2, plot.Axis(2).Label, Grf)
-                            Call ChartHelpers.DrawHorizontalText(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.AxisLabelLoc(3), 3, plot.Axis(3).Label, Grf)
-                            Call ChartHelpers.DrawVerticalText(plot.Meta.AxisLabelLoc(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Axis(0).Label, Grf)
-                            Call ChartHelpers.DrawVerticalText(plot.Meta.AxisLabelLoc(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Axis(1).Label, Grf)
+                            Call ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.AxisLabelLoc(2), 2, plot.Axis(2).Label, Grf)
+                            Call ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.AxisLabelLoc(3), 3, plot.Axis(3).Label, Grf)
+                            Call ChartHelpers.DrawTitle(plot.Meta.AxisLabelLoc(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Axis(0).Label, Grf)
+                            Call ChartHelpers.DrawTitle(plot.Meta.AxisLabelLoc(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Axis(1).Label, Grf)
                         Case 18 'COMMENTS.
                             For commentNo = 1 To plot.Labs.NumComments
                                 Call LineRenderer.DrawValueLabel(False, plot.Labs.Comments(commentNo), plot.Axis(0), plot.Axis(3), plot.Meta, Grf)

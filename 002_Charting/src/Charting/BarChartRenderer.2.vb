@@ -361,7 +361,7 @@ Namespace Charting
                                     ' from the axis range in data values unless custom decimals
                                     ' are set.
                                     If (BarS.DataLabelFormat.DecimalsAuto) Then
-                                        LineRenderer.GetNumberDecimals(YMinValue, YmaxValue, BarS.DataLabelFormat)
+                                        LineRenderer.SetAutoDecimals(YMinValue, YmaxValue, BarS.DataLabelFormat)
                                     Else
                                         BarS.DataLabelFormat.NumDecimals = BarS.DataLabelFormat.NumCustomDecimals
                                     End If

@@ -236,7 +236,7 @@ Partial Module BarChartRenderer
                 ' MeasureRotatedLabel returns. Only this value is positioned vertically further
                 ' down.
                 If .Axis(sIndex).Label.Rotation(LayType) = 3 Then
-                    Call AxisGeometry.MeasureRotatedLabel(.Axis(sIndex).Label, jLabLen, jLabWidth, e)
+                    Call AxisGeometry.LabelRotExtent(.Axis(sIndex).Label, jLabLen, jLabWidth, e)
                     .Meta.AxisLoc(o) += .Axis(sIndex).Label.MarginAbove(LayType)
                     .Meta.AxisLabelLoc(o) = .Meta.AxisLoc(o)
                     .Meta.AxisLoc(o) += jLabLen + .Axis(sIndex).Label.MarginBelow(LayType)
@@ -323,7 +323,7 @@ Partial Module BarChartRenderer
             If Len(.Axis(j).Label.Text) > 0 And .Axis(j).Label.Active Then
                 LayType = .Axis(j).Label.LayType
                 If .Axis(j).Label.Rotation(LayType) = 3 Then
-                    Call AxisGeometry.MeasureRotatedLabel(.Axis(j).Label, iLabLen, _
+                    Call AxisGeometry.LabelRotExtent(.Axis(j).Label, iLabLen, _
                         OPLabWidth, e)
                     RtLoc += .Axis(j).Label.MarginAbove(LayType)
                     .Meta.AxisLabelLoc(c) = RtLoc
@@ -495,7 +495,7 @@ Partial Module BarChartRenderer
             ' of the legend position.
             LayType = .Axis(sIndex).Label.LayType
             If .Axis(sIndex).Label.Rotation(LayType) = 3 Then
-                Call AxisGeometry.MeasureRotatedLabel( _
+                Call AxisGeometry.LabelRotExtent( _
                     .Axis(sIndex).Label, OPLabHeight, OPLabLen, e)
                 ' The alignment places the label's centre on the top edge (0), the middle (1) or
                 ' the bottom edge (2). With top 50, bottom 350 and a length of 100, these give 0,
@@ -517,7 +517,7 @@ Partial Module BarChartRenderer
 
             LayType = .Axis(j).Label.LayType
             If .Axis(j).Label.Rotation(LayType) = 3 Then
-                Call AxisGeometry.MeasureRotatedLabel( _
+                Call AxisGeometry.LabelRotExtent( _
                     .Axis(j).Label, LabLenO, LabHeightO, e)
                 Select Case .Axis(j).Label.HortAlign(LayType)
                 Case 0

@@ -75,13 +75,13 @@ Namespace Charting
 
 
                 If (Chart.Legend.ShowFill <> 0) Then
-                    LineRenderer.chFill(Chart.Legend.Transparency, Chart.Legend.Fill, ax, ay, Chart.Legend.Top, k, g)
+                    LineRenderer.FillLegendArea(Chart.Legend.Transparency, Chart.Legend.Fill, ax, ay, Chart.Legend.Top, k, g)
                 End If
 
 
                 If (Chart.Legend.ShowFrame <> 0) Then
 
-                    LineRenderer.chDrawFrame(Chart.Legend.Frame, ax, ay, Chart.Legend.Top, k, g)
+                    LineRenderer.DrawLegendFrame(Chart.Legend.Frame, ax, ay, Chart.Legend.Top, k, g)
                 End If
 
                 ' Layout runs before the entries are drawn, because pass 3 reads the positions and

@@ -139,7 +139,7 @@ Partial Friend Module BarChartRenderer
 
                 ' The axes and grid lines are sized before parsing. This gives Axis indices 0 to 3
                 ' and two grid lines of each kind for the reads below.
-                ChartHelpers.ResizeAxis(3, Axis)
+                ChartHelpers.InitializeAxes(3, Axis)
                 ReDim GridLine1(1)
                 ReDim GridLine2(1)
                 ' These parts are reset so that nothing from earlier settings survives in them.
@@ -250,7 +250,7 @@ Partial Friend Module BarChartRenderer
                     Order(N) = ColorConversion.ToDouble2(DataString(I))
                 Next N
                 I = I + 1
-                PD.Parse(DataString(I))
+                PD.ParseText(DataString(I))
 
                 I = I + 1
                 ExtraSymbols.Deserialize(DataString(I))
@@ -318,7 +318,7 @@ Partial Friend Module BarChartRenderer
                 BarS.Border.Parse(DataString(I))
                 'BarSFillGroups
                 I = I + 1
-                BarS.FillGroups.Parse(DataString(I))
+                BarS.FillGroups.ParseText(DataString(I))
                 'BarSLine
                 I = I + 1
                 BarS.Line.Parse(DataString(I))

@@ -357,13 +357,13 @@ Partial Module BarChartRenderer
                 BarC.Meta.Min(iXaxis) = BarC.Axis(BarC.Meta.HiGrp).Ref.Minimum
                 BarC.Meta.Max(iYaxis) = BarC.Axis(BarC.Meta.LoNum).Ref.Maximum
                 BarC.Meta.Min(iYaxis) = BarC.Axis(BarC.Meta.LoNum).Ref.Minimum
-                LineRenderer.MeasureAxisText(BarC.Axis(BarC.Meta.LoNum), g, 0.0)
+                LineRenderer.FindAxisOrigin(BarC.Axis(BarC.Meta.LoNum), g, 0.0)
 
-                LineRenderer.MeasureAxisText(BarC.Axis(BarC.Meta.HiNum), g, 0.0)
+                LineRenderer.FindAxisOrigin(BarC.Axis(BarC.Meta.HiNum), g, 0.0)
 
-                LineRenderer.MeasureAxisText(BarC.Axis(BarC.Meta.LoGrp), g, 0.0)
+                LineRenderer.FindAxisOrigin(BarC.Axis(BarC.Meta.LoGrp), g, 0.0)
 
-                LineRenderer.MeasureAxisText(BarC.Axis(BarC.Meta.HiGrp), g, 0.0)
+                LineRenderer.FindAxisOrigin(BarC.Axis(BarC.Meta.HiGrp), g, 0.0)
 
                 AxisRangeCalculator.InitExtraLines(BarC.NumExtraLines, BarC.ExtraLines, BarC.ExtraLineAddEnds, BarC.GridLine1(0), BarC.GridLine2(0), BarC.GridLine1(1), BarC.GridLine2(1))
 
@@ -402,11 +402,11 @@ Partial Module BarChartRenderer
                 LayoutBarChart(BarC, g)
                 'Draw Background Fill
                 If BarC.PD.ShowBackgroundFill Then
-                    LineRenderer.FillArea(BarC.PD.BackgroundTransparency, BarC.PD.BackgroundFill, 0, BarC.Meta.RightEdge, 0, BarC.Meta.Bottom, g)
+                    LineRenderer.FillLegendArea(BarC.PD.BackgroundTransparency, BarC.PD.BackgroundFill, 0, BarC.Meta.RightEdge, 0, BarC.Meta.Bottom, g)
                 End If
                 'Draw Background Border
                 If BarC.PD.ShowBackgroundFrame Then
-                    LineRenderer.DrawFrame(BarC.PD.BackgroundFrame, 0, BarC.Meta.RightEdge, 0, BarC.Meta.Bottom, g)
+                    LineRenderer.DrawLegendFrame(BarC.PD.BackgroundFrame, 0, BarC.Meta.RightEdge, 0, BarC.Meta.Bottom, g)
                 End If
 
 
@@ -416,7 +416,7 @@ Partial Module BarChartRenderer
                 Dim LeftEdge = BarC.Meta.AxisLoc(LeftIndex) - BarC.Meta.iExtend(LeftIndex)
                 Dim RightEdge = BarC.Meta.AxisLoc(RightIndex) + BarC.Meta.iExtend(RightIndex)
                 If BarC.PD.ShowInteriorFill Then
-                    LineRenderer.FillArea(BarC.PD.InteriorTransparency, BarC.PD.InteriorFill, TopEdge, BottomEdge, LeftEdge, RightEdge, g)
+                    LineRenderer.FillLegendArea(BarC.PD.InteriorTransparency, BarC.PD.InteriorFill, TopEdge, BottomEdge, LeftEdge, RightEdge, g)
                 End If
 
                 ' Numeric values map to pixel positions between the two group axes. Group values
@@ -446,7 +446,7 @@ Partial Module BarChartRenderer
                 Dim AxisOrderIdx As Integer
                 Dim iOrder() As Integer
 
-                AxisRangeCalculator.GetDrawOrder(0, AxisOrderIdx, iOrder)
+                AxisRangeCalculator.GetPaintOrder(0, AxisOrderIdx, iOrder)
 
                 Dim ip As Integer, icode As Integer
                 For ip = 0 To BarC.NumOrder
@@ -537,9 +537,9 @@ Partial Module BarChartRenderer
                             If BarC.Axis(BarC.Meta.LoHort).Line.Active = 1 Then LineRenderer.DrawAxisPart(4, BarC.Axis(BarC.Meta.LoHort), BarC.Meta, g)
 
                         Case 5
-                            If BarC.Axis(BarC.Meta.HiHort).Ref.Active Then AxisGeometry.DrawAxisReference(BarC.Axis(BarC.Meta.HiHort), g)
+                            If BarC.Axis(BarC.Meta.HiHort).Ref.Active Then AxisGeometry.DrawTickLabels(BarC.Axis(BarC.Meta.HiHort), g)
 
-                            If BarC.Axis(BarC.Meta.LoHort).Ref.Active Then AxisGeometry.DrawAxisReference(BarC.Axis(BarC.Meta.LoHort), g)
+                            If BarC.Axis(BarC.Meta.LoHort).Ref.Active Then AxisGeometry.DrawTickLabels(BarC.Axis(BarC.Meta.LoHort), g)
 
                         Case 6
                             bAddExtraBorder = False
@@ -558,9 +558,9 @@ Partial Module BarChartRenderer
                             If BarC.Axis(BarC.Meta.HiVert).Line.Active = 1 Then LineRenderer.DrawAxisPart(7, BarC.Axis(BarC.Meta.HiVert), BarC.Meta, g)
 
                         Case 8
-                            If BarC.Axis(BarC.Meta.LoVert).Ref.Active Then AxisGeometry.DrawAxisReference(BarC.Axis(BarC.Meta.LoVert), g)
+                            If BarC.Axis(BarC.Meta.LoVert).Ref.Active Then AxisGeometry.DrawTickLabels(BarC.Axis(BarC.Meta.LoVert), g)
 
-                            If BarC.Axis(BarC.Meta.HiVert).Ref.Active Then AxisGeometry.DrawAxisReference(BarC.Axis(BarC.Meta.HiVert), g)
+                            If BarC.Axis(BarC.Meta.HiVert).Ref.Active Then AxisGeometry.DrawTickLabels(BarC.Axis(BarC.Meta.HiVert), g)
 
                         Case 9
                             ' Unlike grids, ticks are drawn for each vertical axis on its own

@@ -115,8 +115,8 @@ Partial Module BarChartRenderer
             PD.ShowBackgroundFrame = _YesNo.No
             PD.ShowInteriorFill = _YesNo.Yes
             ''Defaults for connect lines
-            LineRenderer.LineNoFormatDefaults(_LineDirection.Vertical, Color.Black, BarS.ConnectBetweenMeans)
-            LineRenderer.LineNoFormatDefaults(_LineDirection.Vertical, Color.Black, BarS.ConnectWithinMeans)
+            LineRenderer.InitializeLine(_LineDirection.Vertical, Color.Black, BarS.ConnectBetweenMeans)
+            LineRenderer.InitializeLine(_LineDirection.Vertical, Color.Black, BarS.ConnectWithinMeans)
             ' With two factors the between-means connect line takes its format from the group.
             If NumFactors = 2 Then
                 BarS.ConnectBetweenMeans.Line.FormatSource = _ObjectFormatSource.Group

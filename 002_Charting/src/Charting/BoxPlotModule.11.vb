@@ -16,7 +16,7 @@ Partial Module BoxPlotModule
             Legend.Active = 0
             LegendBP.Active = 0
 
-            ChartHelpers.InitAxisParms(3, Axis)   'default for all XY plots
+            ChartHelpers.InitializeAxes(3, Axis)   'default for all XY plots
 
             ' Index 0 holds the vertical grid line and index 1 the horizontal one, as set further
             ' down; both start inactive.

@@ -28,7 +28,7 @@ Partial Module BoxPlotModule
             J = 0
 
             ' Axis(0) through Axis(3) are read below, so the array must reach index 3.
-            Call ChartHelpers.InitializeAxisArray(3, Axis)
+            Call ChartHelpers.InitializeAxes(3, Axis)
             ' Only indices 0 and 1 of each grid line array are read and written.
             ReDim GridLine1(1)
             ReDim GridLine2(1)
@@ -75,7 +75,7 @@ Partial Module BoxPlotModule
             For I = 0 To NumOrder
                 J = J + 1 : Order(I) = CInt(ColorConversion.ToDouble2(b(J)))
             Next I
-            J = J + 1 : PlotData.Parse(b(J))
+            J = J + 1 : PlotData.ParseText(b(J))
             J = J + 1 : ExtraSymbols.Deserialize(b(J))
 
             ' The DendroLimits fields follow ExtraSymbols, and the remaining Dendro fields follow
@@ -94,7 +94,7 @@ Partial Module BoxPlotModule
             J = J + 1 : Dendro.ShowNonClusterLine = CInt(ColorConversion.ToDouble2(b(J)))
             ' LineSource is stored as the enum's integer value and cast back here.
             J = J + 1 : Dendro.LineSource = CType(CInt(ColorConversion.ToDouble2(b(J))), _ParentCustom)
-            J = J + 1 : Dendro.ClusterFill.Parse(b(J))
+            J = J + 1 : Dendro.ClusterFill.ParseText(b(J))
             J = J + 1 : Dendro.ClusterLine.Parse(b(J))
             J = J + 1 : Dendro.NonClusterLine.Parse(b(J))
             J = J + 1 : Dendro.NonClusterLineAddEnds.Deserialize(b(J))

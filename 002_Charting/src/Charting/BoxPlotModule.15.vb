@@ -23,7 +23,7 @@ Partial Module BoxPlotModule
             PercentWidth = 100
 
 
-            LineRenderer.SetLineElement(_LineDirection.Vertical, Color.Black, OutLine)
+            LineRenderer.InitializeLine(_LineDirection.Vertical, Color.Black, OutLine)
 
             ' ReDim takes the upper bound, so NumSegments = 15 gives sixteen elements, indices 0
             ' to 15, and each one is filled below.

@@ -391,8 +391,8 @@ Namespace Charting
                     ReDim Preserve plotData(count)
                     'If Slide show is being used ALL grid settings that are striped in plot will be exluded EXCEPT for GridMinor.
                     'Grid Minor is used to draw the 0 and the 100 percent lines
-                    ChartAxisHelpers.SetLineParams(e.Axis(e.Meta.LoGrp).Line.Active, e.Axis(e.Meta.LoGrp).Ref.Active, e.Meta.ShowAxis(e.Meta.LoNum), e.Meta.ShowAxis(e.Meta.HiNum))
-                    ChartAxisHelpers.SetLineParams(e.Axis(e.Meta.LoNum).Line.Active, e.Axis(e.Meta.LoNum).Ref.Active, e.Meta.ShowAxis(e.Meta.LoGrp), e.Meta.ShowAxis(e.Meta.HiGrp))
+                    ChartAxisHelpers.DoubleLineAxisAdj(e.Axis(e.Meta.LoGrp).Line.Active, e.Axis(e.Meta.LoGrp).Ref.Active, e.Meta.ShowAxis(e.Meta.LoNum), e.Meta.ShowAxis(e.Meta.HiNum))
+                    ChartAxisHelpers.DoubleLineAxisAdj(e.Axis(e.Meta.LoNum).Line.Active, e.Axis(e.Meta.LoNum).Ref.Active, e.Meta.ShowAxis(e.Meta.LoGrp), e.Meta.ShowAxis(e.Meta.HiGrp))
 
                     e.PD.LogScale(xIndex) = e.Axis(e.Meta.HiGrp).Scale
                     e.PD.LogScale(yIndex) = e.Axis(e.Meta.LoNum).Scale
@@ -458,10 +458,10 @@ Namespace Charting
                     e.Box.XMin = e.Axis(e.Meta.LoGrp).Ref.Minimum
                     e.Box.XMax = e.Axis(e.Meta.LoGrp).Ref.Maximum
 
-                    LineRenderer.GetTwoAxesLoc(e.Axis(e.Meta.LoNum), ghPlot, 0.0)
-                    LineRenderer.GetTwoAxesLoc(e.Axis(e.Meta.HiNum), ghPlot, 0.0)
-                    LineRenderer.GetTwoAxesLoc(e.Axis(e.Meta.LoGrp), ghPlot, 0.0)
-                    LineRenderer.GetTwoAxesLoc(e.Axis(e.Meta.HiGrp), ghPlot, 0.0)
+                    LineRenderer.FindAxisOrigin(e.Axis(e.Meta.LoNum), ghPlot, 0.0)
+                    LineRenderer.FindAxisOrigin(e.Axis(e.Meta.HiNum), ghPlot, 0.0)
+                    LineRenderer.FindAxisOrigin(e.Axis(e.Meta.LoGrp), ghPlot, 0.0)
+                    LineRenderer.FindAxisOrigin(e.Axis(e.Meta.HiGrp), ghPlot, 0.0)
 
                     AxisRangeCalculator.InitExtraLines(e.NumExtraLines, e.ExtraLines, e.ExtraLineAddEnds, e.GridLine1(0), e.GridLine2(0), e.GridLine1(1), e.GridLine2(1))
 
@@ -526,11 +526,11 @@ Namespace Charting
 
                     'Draw the background fill
                     If e.PD.ShowBackgroundFill Then
-                        LineRenderer.DrawFilledRectangle(e.PD.BackgroundTransparency, e.PD.BackgroundFill, 0, e.Meta.RightEdge, 0, e.Meta.Bottom, ghPlot)
+                        LineRenderer.FillLegendArea(e.PD.BackgroundTransparency, e.PD.BackgroundFill, 0, e.Meta.RightEdge, 0, e.Meta.Bottom, ghPlot)
                     End If
                     'Draw the background frame
                     If e.PD.ShowBackgroundFrame Then
-                        LineRenderer.DrawFrame(e.PD.BackgroundFrame, 0, e.Meta.RightEdge, 0, e.Meta.Bottom, ghPlot)
+                        LineRenderer.DrawLegendFrame(e.PD.BackgroundFrame, 0, e.Meta.RightEdge, 0, e.Meta.Bottom, ghPlot)
                     End If
 
                     'Compute the interior frame
@@ -541,7 +541,7 @@ Namespace Charting
 
                     'Draw the interior fill
                     If e.PD.ShowInteriorFill Then
-                        LineRenderer.DrawFilledRectangle(e.PD.InteriorTransparency, e.PD.InteriorFill, interiorX1, interiorX2, interiorY1, interiorY2, ghPlot)
+                        LineRenderer.FillLegendArea(e.PD.InteriorTransparency, e.PD.InteriorFill, interiorX1, interiorX2, interiorY1, interiorY2, ghPlot)
                     End If
 
                     'Set the intercepts and slopes of both scales
@@ -591,27 +591,27 @@ Namespace Charting
                             Case _POrder.Titles
                                 'Draw the graphs titles.
                                 'Draw Title1 for the first factor category class
-                                ChartHelpers.DrawHorizAxisText(e.Meta.AxisLoc(leftSide), e.Meta.AxisLoc(rightSide), e.Meta.iPlot(leftSide), e.Meta.iPlot(rightSide), e.Meta.Title1(topSide), topSide, e.Labs.Title1(topSide), ghPlot)
+                                ChartHelpers.PlaceTitle(e.Meta.AxisLoc(leftSide), e.Meta.AxisLoc(rightSide), e.Meta.iPlot(leftSide), e.Meta.iPlot(rightSide), e.Meta.Title1(topSide), topSide, e.Labs.Title1(topSide), ghPlot)
                                 'Draw Title2 for the first factor category class
-                                ChartHelpers.DrawHorizAxisText(e.Meta.AxisLoc(leftSide), e.Meta.AxisLoc(rightSide), e.Meta.iPlot(leftSide), e.Meta.iPlot(rightSide), e.Meta.Title2(topSide), topSide, e.Labs.Title2(topSide), ghPlot)
+                                ChartHelpers.PlaceTitle(e.Meta.AxisLoc(leftSide), e.Meta.AxisLoc(rightSide), e.Meta.iPlot(leftSide), e.Meta.iPlot(rightSide), e.Meta.Title2(topSide), topSide, e.Labs.Title2(topSide), ghPlot)
                                 'Draw Title1 for the second factor category class
-                                ChartHelpers.DrawHorizAxisText(e.Meta.AxisLoc(leftSide), e.Meta.AxisLoc(rightSide), e.Meta.iPlot(leftSide), e.Meta.iPlot(rightSide), e.Meta.Title1(bottomSide), bottomSide, e.Labs.Title1(bottomSide), ghPlot)
+                                ChartHelpers.PlaceTitle(e.Meta.AxisLoc(leftSide), e.Meta.AxisLoc(rightSide), e.Meta.iPlot(leftSide), e.Meta.iPlot(rightSide), e.Meta.Title1(bottomSide), bottomSide, e.Labs.Title1(bottomSide), ghPlot)
                                 'Draw Title2 for the second factor category class
-                                ChartHelpers.DrawHorizAxisText(e.Meta.AxisLoc(leftSide), e.Meta.AxisLoc(rightSide), e.Meta.iPlot(leftSide), e.Meta.iPlot(rightSide), e.Meta.Title2(bottomSide), bottomSide, e.Labs.Title2(bottomSide), ghPlot)
+                                ChartHelpers.PlaceTitle(e.Meta.AxisLoc(leftSide), e.Meta.AxisLoc(rightSide), e.Meta.iPlot(leftSide), e.Meta.iPlot(rightSide), e.Meta.Title2(bottomSide), bottomSide, e.Labs.Title2(bottomSide), ghPlot)
                                 'Draw Title1 for the Vertical Categorical
-                                ChartHelpers.DrawVertAxisText(e.Meta.Title1(leftSide), e.Meta.AxisLoc(topSide), e.Meta.AxisLoc(bottomSide), leftSide, e.Labs.Title1(leftSide), ghPlot)
+                                ChartHelpers.DrawTitle(e.Meta.Title1(leftSide), e.Meta.AxisLoc(topSide), e.Meta.AxisLoc(bottomSide), leftSide, e.Labs.Title1(leftSide), ghPlot)
                                 'Draw Title2 for the Vertical Categorical
-                                ChartHelpers.DrawVertAxisText(e.Meta.Title2(leftSide), e.Meta.AxisLoc(topSide), e.Meta.AxisLoc(bottomSide), leftSide, e.Labs.Title2(leftSide), ghPlot)
+                                ChartHelpers.DrawTitle(e.Meta.Title2(leftSide), e.Meta.AxisLoc(topSide), e.Meta.AxisLoc(bottomSide), leftSide, e.Labs.Title2(leftSide), ghPlot)
                                 'Draw Title1 for the Horizontal Categorical
-                                ChartHelpers.DrawVertAxisText(e.Meta.Title1(rightSide), e.Meta.AxisLoc(topSide), e.Meta.AxisLoc(bottomSide), rightSide, e.Labs.Title1(rightSide), ghPlot)
+                                ChartHelpers.DrawTitle(e.Meta.Title1(rightSide), e.Meta.AxisLoc(topSide), e.Meta.AxisLoc(bottomSide), rightSide, e.Labs.Title1(rightSide), ghPlot)
                                 'Draw Title2 for the Horizontal Categorical
-                                ChartHelpers.DrawVertAxisText(e.Meta.Title2(rightSide), e.Meta.AxisLoc(topSide), e.Meta.AxisLoc(bottomSide), rightSide, e.Labs.Title2(rightSide), ghPlot)
+                                ChartHelpers.DrawTitle(e.Meta.Title2(rightSide), e.Meta.AxisLoc(topSide), e.Meta.AxisLoc(bottomSide), rightSide, e.Labs.Title2(rightSide), ghPlot)
                             Case _POrder.Labels
                                 'Draw Vertical and Horizontal Numerical and Categorical labels
-                                ChartHelpers.DrawHorizAxisText(e.Meta.AxisLoc(leftSide), e.Meta.AxisLoc(rightSide), e.Meta.AxisLoc(leftSide), e.Meta.AxisLoc(rightSide), e.Meta.AxisLabelLoc(topSide), e.Meta.HiHort, e.Axis(e.Meta.HiHort).Label, ghPlot)
-                                ChartHelpers.DrawHorizAxisText(e.Meta.AxisLoc(leftSide), e.Meta.AxisLoc(rightSide), e.Meta.AxisLoc(leftSide), e.Meta.AxisLoc(rightSide), e.Meta.AxisLabelLoc(bottomSide), e.Meta.LoHort, e.Axis(e.Meta.LoHort).Label, ghPlot)
-                                ChartHelpers.DrawVertAxisText(e.Meta.AxisLabelLoc(leftSide), e.Meta.AxisLoc(topSide), e.Meta.AxisLoc(bottomSide), e.Meta.LoVert, e.Axis(e.Meta.LoVert).Label, ghPlot)
-                                ChartHelpers.DrawVertAxisText(e.Meta.AxisLabelLoc(rightSide), e.Meta.AxisLoc(topSide), e.Meta.AxisLoc(bottomSide), e.Meta.HiVert, e.Axis(e.Meta.HiVert).Label, ghPlot)
+                                ChartHelpers.PlaceTitle(e.Meta.AxisLoc(leftSide), e.Meta.AxisLoc(rightSide), e.Meta.AxisLoc(leftSide), e.Meta.AxisLoc(rightSide), e.Meta.AxisLabelLoc(topSide), e.Meta.HiHort, e.Axis(e.Meta.HiHort).Label, ghPlot)
+                                ChartHelpers.PlaceTitle(e.Meta.AxisLoc(leftSide), e.Meta.AxisLoc(rightSide), e.Meta.AxisLoc(leftSide), e.Meta.AxisLoc(rightSide), e.Meta.AxisLabelLoc(bottomSide), e.Meta.LoHort, e.Axis(e.Meta.LoHort).Label, ghPlot)
+                                ChartHelpers.DrawTitle(e.Meta.AxisLabelLoc(leftSide), e.Meta.AxisLoc(topSide), e.Meta.AxisLoc(bottomSide), e.Meta.LoVert, e.Axis(e.Meta.LoVert).Label, ghPlot)
+                                ChartHelpers.DrawTitle(e.Meta.AxisLabelLoc(rightSide), e.Meta.AxisLoc(topSide), e.Meta.AxisLoc(bottomSide), e.Meta.HiVert, e.Axis(e.Meta.HiVert).Label, ghPlot)
                             Case _POrder.GridLinesHMajor
                                 'Draws the Horizontal line from the Horizontal categorical axis if needed
                                 drawHoriz = False
@@ -653,8 +653,8 @@ Namespace Charting
                                 If e.Axis(e.Meta.LoHort).Line.Active = _ActiveType.Active Then Call LineRenderer.DrawAxisPart(_POrder.NumAxisHMajor, e.Axis(e.Meta.LoHort), e.Meta, ghPlot)
                             Case _POrder.NumAxisNMajor
                                 'Draws the 0% and 100% on the Vertical Numerical Axis
-                                If e.Axis(e.Meta.HiHort).Ref.Active Then AxisGeometry.QCShowRef(e.Axis(e.Meta.HiHort), ghPlot)
-                                If e.Axis(e.Meta.LoHort).Ref.Active Then AxisGeometry.QCShowRef(e.Axis(e.Meta.LoHort), ghPlot)
+                                If e.Axis(e.Meta.HiHort).Ref.Active Then AxisGeometry.DrawTickLabels(e.Axis(e.Meta.HiHort), ghPlot)
+                                If e.Axis(e.Meta.LoHort).Ref.Active Then AxisGeometry.DrawTickLabels(e.Axis(e.Meta.LoHort), ghPlot)
                             Case _POrder.AxisTickMajorH
                                 'Draws the vertical tics on top and bottom or the horizontal axes.
                                 drawHTicks = False
@@ -677,8 +677,8 @@ Namespace Charting
                                 If e.Axis(e.Meta.LoVert).Line.Active = _ActiveType.Active Then Call LineRenderer.DrawAxisPart(_POrder.NumAxisHNumAxisN, e.Axis(e.Meta.LoVert), e.Meta, ghPlot)
                                 If e.Axis(e.Meta.HiVert).Line.Active = _ActiveType.Active Then Call LineRenderer.DrawAxisPart(_POrder.NumAxisHNumAxisN, e.Axis(e.Meta.HiVert), e.Meta, ghPlot)
                             Case _POrder.AxisHRef
-                                If e.Axis(e.Meta.LoVert).Ref.Active Then AxisGeometry.QCShowRef(e.Axis(e.Meta.LoVert), ghPlot)
-                                If e.Axis(e.Meta.HiVert).Ref.Active Then AxisGeometry.QCShowRef(e.Axis(e.Meta.HiVert), ghPlot)
+                                If e.Axis(e.Meta.LoVert).Ref.Active Then AxisGeometry.DrawTickLabels(e.Axis(e.Meta.LoVert), ghPlot)
+                                If e.Axis(e.Meta.HiVert).Ref.Active Then AxisGeometry.DrawTickLabels(e.Axis(e.Meta.HiVert), ghPlot)
                             Case _POrder.AxisTickMajorN
                                 'Draws the tics on the left and right or the vertical axes.
                                 drawVTicks = False
@@ -754,26 +754,26 @@ Namespace Charting
             End Using
             'Resets everything after all the homework is done
 
-            ChartHelpers.ResetText(e.Axis(e.Meta.HiGrp).Label)
-            ChartHelpers.ResetText(e.Axis(e.Meta.LoGrp).Label)
-            ChartHelpers.ResetText(e.Axis(e.Meta.LoNum).Label)
-            ChartHelpers.ResetText(e.Axis(e.Meta.HiNum).Label)
+            ChartHelpers.ClearLabelText(e.Axis(e.Meta.HiGrp).Label)
+            ChartHelpers.ClearLabelText(e.Axis(e.Meta.LoGrp).Label)
+            ChartHelpers.ClearLabelText(e.Axis(e.Meta.LoNum).Label)
+            ChartHelpers.ClearLabelText(e.Axis(e.Meta.HiNum).Label)
 
-            ChartHelpers.ResetText(e.Labs.Title1(topSide))
-            ChartHelpers.ResetText(e.Labs.Title2(topSide))
-            ChartHelpers.ResetText(e.Labs.Title1(bottomSide))
-            ChartHelpers.ResetText(e.Labs.Title2(bottomSide))
-            ChartHelpers.ResetText(e.Labs.Title1(leftSide))
-            ChartHelpers.ResetText(e.Labs.Title2(leftSide))
-            ChartHelpers.ResetText(e.Labs.Title1(rightSide))
-            ChartHelpers.ResetText(e.Labs.Title2(rightSide))
+            ChartHelpers.ClearLabelText(e.Labs.Title1(topSide))
+            ChartHelpers.ClearLabelText(e.Labs.Title2(topSide))
+            ChartHelpers.ClearLabelText(e.Labs.Title1(bottomSide))
+            ChartHelpers.ClearLabelText(e.Labs.Title2(bottomSide))
+            ChartHelpers.ClearLabelText(e.Labs.Title1(leftSide))
+            ChartHelpers.ClearLabelText(e.Labs.Title2(leftSide))
+            ChartHelpers.ClearLabelText(e.Labs.Title1(rightSide))
+            ChartHelpers.ClearLabelText(e.Labs.Title2(rightSide))
 
             For resetCommentNum = 1 To e.Labs.NumComments
-                ChartHelpers.ResetText(e.Labs.Comments(resetCommentNum))
+                ChartHelpers.ClearLabelText(e.Labs.Comments(resetCommentNum))
             Next resetCommentNum
 
-            ChartHelpers.ResetText(e.Legend.Label)
-            ChartHelpers.ResetText(e.Legend.Label2)
+            ChartHelpers.ClearLabelText(e.Legend.Label)
+            ChartHelpers.ClearLabelText(e.Legend.Label2)
         End Sub
     End Module
 End Namespace

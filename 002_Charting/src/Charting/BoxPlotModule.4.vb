@@ -31,8 +31,8 @@ Partial Module BoxPlotModule
 
 		'Compose Title area
 		d.Meta.AxisLoc(iY) = d.PD.Margin(iY)
-		AxisRangeCalculator.PlaceTitle(d.Meta.AxisLoc(iY), d.Meta.Title1(iY), e, d.Labs.Title1(iY))
-		AxisRangeCalculator.PlaceTitle(d.Meta.AxisLoc(iY), d.Meta.Title2(iY), e, d.Labs.Title2(iY))
+		AxisRangeCalculator.ReserveLabelSpace(d.Meta.AxisLoc(iY), d.Meta.Title1(iY), e, d.Labs.Title1(iY))
+		AxisRangeCalculator.ReserveLabelSpace(d.Meta.AxisLoc(iY), d.Meta.Title2(iY), e, d.Labs.Title2(iY))
 
 		' Outside positions reserve a band on each side: 0, 1, 2, 13 and 14 above; 3, 4, 5, 15 and
 		' 16 below; 6, 7, 8, 13 and 15 left; 9, 10, 11, 14 and 16 right. Corner positions 13 to 16
@@ -47,7 +47,7 @@ Partial Module BoxPlotModule
 			End Select
 		End If
 
-		AxisRangeCalculator.PlaceTitle(d.Meta.AxisLoc(iY), d.Meta.AxisLabelLoc(iY), e, d.Axis(iAxisTop).Label)
+		AxisRangeCalculator.ReserveLabelSpace(d.Meta.AxisLoc(iY), d.Meta.AxisLabelLoc(iY), e, d.Axis(iAxisTop).Label)
 
 		t = d.Axis(iAxisTop).Ref.Label.LayType
 
@@ -121,7 +121,7 @@ Partial Module BoxPlotModule
 			End If
 		End With
 
-		AxisRangeCalculator.PlaceTitle(top, d.Meta.AxisLabelLoc(iY1), e, d.Axis(iAxisBottom).Label)
+		AxisRangeCalculator.ReserveLabelSpace(top, d.Meta.AxisLabelLoc(iY1), e, d.Axis(iAxisBottom).Label)
 
 		If (d.Legend.ShowLegend <> 0) And (d.Legend.Inside = 0) Then
 			Select Case d.Legend.Position
@@ -132,8 +132,8 @@ Partial Module BoxPlotModule
 			End Select
 		End If
 
-		AxisRangeCalculator.PlaceTitle(top, d.Meta.Title1(iY1), e, d.Labs.Title1(iY1))
-		AxisRangeCalculator.PlaceTitle(top, d.Meta.Title2(iY1), e, d.Labs.Title2(iY1))
+		AxisRangeCalculator.ReserveLabelSpace(top, d.Meta.Title1(iY1), e, d.Labs.Title1(iY1))
+		AxisRangeCalculator.ReserveLabelSpace(top, d.Meta.Title2(iY1), e, d.Labs.Title2(iY1))
 
 		' This is the outer edge of the content; Bottom adds the bottom margin after it.
 		d.Meta.iPlot(iY1) = top
@@ -143,8 +143,8 @@ Partial Module BoxPlotModule
 		d.Meta.AxisLoc(iX) = d.PD.Margin(iX)
 		d.Meta.iPlot(iX) = d.Meta.AxisLoc(iX)
 
-		AxisRangeCalculator.PlaceTitle(d.Meta.AxisLoc(iX), d.Meta.Title1(iX), e, d.Labs.Title1(iX))
-		AxisRangeCalculator.PlaceTitle(d.Meta.AxisLoc(iX), d.Meta.Title2(iX), e, d.Labs.Title2(iX))
+		AxisRangeCalculator.ReserveLabelSpace(d.Meta.AxisLoc(iX), d.Meta.Title1(iX), e, d.Labs.Title1(iX))
+		AxisRangeCalculator.ReserveLabelSpace(d.Meta.AxisLoc(iX), d.Meta.Title2(iX), e, d.Labs.Title2(iX))
 		If (d.Legend.ShowLegend <> 0) And (d.Legend.Inside = 0) Then
 			Select Case d.Legend.Position
 				Case 6, 7, 8, 13, 15
@@ -162,12 +162,12 @@ Partial Module BoxPlotModule
 			' A vertical title's width s comes from DoVerticalLabel. The second output is not
 			' needed here.
 			If d.Axis(iAxisLeft).Label.Rotation(t) = 3 Then
-				AxisGeometry.DoVerticalLabel(d.Axis(iAxisLeft).Label, s, m, e)
+				AxisGeometry.LabelRotExtent(d.Axis(iAxisLeft).Label, s, m, e)
 				d.Meta.AxisLoc(iX) = d.Meta.AxisLoc(iX) + d.Axis(iAxisLeft).Label.MarginAbove(t)
 				d.Meta.AxisLabelLoc(iX) = d.Meta.AxisLoc(iX)
 				d.Meta.AxisLoc(iX) = d.Meta.AxisLoc(iX) + s + d.Axis(iAxisLeft).Label.MarginBelow(t)
 			Else
-				AxisRangeCalculator.PlaceTitle(d.Meta.AxisLoc(iX), d.Meta.AxisLabelLoc(iX), e, d.Axis(iAxisLeft).Label)
+				AxisRangeCalculator.ReserveLabelSpace(d.Meta.AxisLoc(iX), d.Meta.AxisLabelLoc(iX), e, d.Axis(iAxisLeft).Label)
 			End If
 		End If
 
@@ -240,12 +240,12 @@ Partial Module BoxPlotModule
 		If (Len(d.Axis(iAxisRight).Label.Text) > 0) And d.Axis(iAxisRight).Label.Active Then
 			t = d.Axis(iAxisRight).Label.LayType
 			If d.Axis(iAxisRight).Label.Rotation(t) = 3 Then
-				AxisGeometry.DoVerticalLabel(d.Axis(iAxisRight).Label, k, j, e)
+				AxisGeometry.LabelRotExtent(d.Axis(iAxisRight).Label, k, j, e)
 				MaxSize = MaxSize + d.Axis(iAxisRight).Label.MarginAbove(t)
 				d.Meta.AxisLabelLoc(iX1) = MaxSize
 				MaxSize = MaxSize + k + d.Axis(iAxisRight).Label.MarginBelow(t)
 			Else
-				AxisRangeCalculator.PlaceTitle(MaxSize, d.Meta.AxisLabelLoc(iX1), e, d.Axis(iAxisRight).Label)
+				AxisRangeCalculator.ReserveLabelSpace(MaxSize, d.Meta.AxisLabelLoc(iX1), e, d.Axis(iAxisRight).Label)
 			End If
 		End If
 
@@ -258,8 +258,8 @@ Partial Module BoxPlotModule
 			End Select
 		End If
 
-		AxisRangeCalculator.PlaceTitle(MaxSize, d.Meta.Title1(iX1), e, d.Labs.Title1(iX1))
-		AxisRangeCalculator.PlaceTitle(MaxSize, d.Meta.Title2(iX1), e, d.Labs.Title2(iX1))
+		AxisRangeCalculator.ReserveLabelSpace(MaxSize, d.Meta.Title1(iX1), e, d.Labs.Title1(iX1))
+		AxisRangeCalculator.ReserveLabelSpace(MaxSize, d.Meta.Title2(iX1), e, d.Labs.Title2(iX1))
 
 		' Position 12 centres the legend over the data area. If the legend is taller or wider than
 		' that area, it aligns to the top or left edge instead.
@@ -403,7 +403,7 @@ Partial Module BoxPlotModule
 		' centre (1) or bottom (2) of the data area. With a top of 50, a bottom of 350 and r =
 		' 100, case 1 gives 200 - 50 = 150.
 		If d.Axis(iAxisLeft).Label.Rotation(t) = 3 Then
-			AxisGeometry.DoVerticalLabel(d.Axis(iAxisLeft).Label, o, r, e)
+			AxisGeometry.LabelRotExtent(d.Axis(iAxisLeft).Label, o, r, e)
 			Select Case d.Axis(iAxisLeft).Label.HortAlign(t)
 				Case 0
 					d.Axis(iAxisLeft).Label.VertPosition(t) = CInt(d.Meta.AxisLoc(iY) - r / 2)
@@ -416,7 +416,7 @@ Partial Module BoxPlotModule
 
 		t = d.Axis(iAxisRight).Label.LayType
 		If d.Axis(iAxisRight).Label.Rotation(t) = 3 Then
-			AxisGeometry.DoVerticalLabel(d.Axis(iAxisRight).Label, n, q, e)
+			AxisGeometry.LabelRotExtent(d.Axis(iAxisRight).Label, n, q, e)
 			Select Case d.Axis(iAxisRight).Label.HortAlign(t)
 				Case 0
 					d.Axis(iAxisRight).Label.VertPosition(t) = CInt(d.Meta.AxisLoc(iY) - q / 2)
@@ -459,8 +459,8 @@ Partial Module BoxPlotModule
 			t = d.Legend.Top + d.Legend.Height
 			' The fill comes before the frame so the frame is drawn on top. Both take left, right,
 			' top, bottom.
-			If d.Legend.ShowFill Then LineRenderer.FillRectangle(d.Legend.Transparency, d.Legend.Fill, iX, iY, d.Legend.Top, t, e)
-			If d.Legend.ShowFrame Then LineRenderer.DrawFrame(d.Legend.Frame, iX, iY, d.Legend.Top, t, e)
+			If d.Legend.ShowFill Then LineRenderer.FillLegendArea(d.Legend.Transparency, d.Legend.Fill, iX, iY, d.Legend.Top, t, e)
+			If d.Legend.ShowFrame Then LineRenderer.DrawLegendFrame(d.Legend.Frame, iX, iY, d.Legend.Top, t, e)
 			' Sections are laid out before rendering, which draws them with that same section
 			' argument.
 			LegendLayout.LayoutLegendSections(3, d.Legend, e)

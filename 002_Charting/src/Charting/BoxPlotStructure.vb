@@ -145,7 +145,7 @@ Partial Module BoxPlotModule
             End If
             ' Field 0 is never read as a setting, because each read advances O first.
             O = 0
-            ChartHelpers.cClassDownLevel(3, Axis)
+            ChartHelpers.InitializeAxes(3, Axis)
 
             ' Both sides and both grid lines get two slots, indexes 0 and 1, before they are
             ' filled below.
@@ -176,23 +176,23 @@ Partial Module BoxPlotModule
             NumSymRefs = CInt(ColorConversion.ToDouble2(S(O)))
             O = O + 1
             ' The axes are stored in the order 2, 3, 0, 1, not by index.
-            Axis(2).ReadPrivate(S(O))
+            Axis(2).ParseFromString(S(O))
             O = O + 1
-            Axis(3).ReadPrivate(S(O))
+            Axis(3).ParseFromString(S(O))
             O = O + 1
-            Axis(0).ReadPrivate(S(O))
+            Axis(0).ParseFromString(S(O))
             O = O + 1
-            Axis(1).ReadPrivate(S(O))
+            Axis(1).ParseFromString(S(O))
             O = O + 1
-            Box.Side(0).BorderLine.ReadPrivate(S(O))
+            Box.Side(0).BorderLine.Parse(S(O))
             O = O + 1
-            Box.Side(1).BorderLine.ReadPrivate(S(O))
+            Box.Side(1).BorderLine.Parse(S(O))
             O = O + 1
             Box.ReadPrivate(S(O))
             O = O + 1
-            Box.Side(0).BoxFill.ReadPrivate(S(O))
+            Box.Side(0).BoxFill.ParseText(S(O))
             O = O + 1
-            Box.Side(1).BoxFill.ReadPrivate(S(O))
+            Box.Side(1).BoxFill.ParseText(S(O))
             O = O + 1
             GapGroup = CInt(ColorConversion.ToDouble2(S(O)))
             O = O + 1
@@ -209,9 +209,9 @@ Partial Module BoxPlotModule
             DataLabelPosition = CInt(ColorConversion.ToDouble2(S(O)))
 
             O = O + 1
-            Box.Side(0).Crossbar.ReadPrivate(S(O))
+            Box.Side(0).Crossbar.Parse(S(O))
             O = O + 1
-            Box.Side(1).Crossbar.ReadPrivate(S(O))
+            Box.Side(1).Crossbar.Parse(S(O))
             O = O + 1
             Box.Side(0).CrossbarTick = CInt(ColorConversion.ToDouble2(S(O)))
             O = O + 1
@@ -230,25 +230,25 @@ Partial Module BoxPlotModule
             Next
 
             O = O + 1
-            Box.Side(0).Whisker.ReadPrivate(S(O))
+            Box.Side(0).Whisker.Parse(S(O))
             O = O + 1
-            Box.Side(1).Whisker.ReadPrivate(S(O))
+            Box.Side(1).Whisker.Parse(S(O))
             O = O + 1
-            Box.Side(0).ConnectBetween.ReadPrivate(S(O))
+            Box.Side(0).ConnectBetween.Parse(S(O))
             O = O + 1
-            Box.Side(1).ConnectBetween.ReadPrivate(S(O))
+            Box.Side(1).ConnectBetween.Parse(S(O))
             O = O + 1
-            Box.Side(0).ConnectWithin.ReadPrivate(S(O))
+            Box.Side(0).ConnectWithin.Parse(S(O))
             O = O + 1
-            Box.Side(1).ConnectWithin.ReadPrivate(S(O))
+            Box.Side(1).ConnectWithin.Parse(S(O))
             O = O + 1
-            Box.ConnectBetween50.ReadPrivate(S(O))
+            Box.ConnectBetween50.Parse(S(O))
             O = O + 1
-            Box.ConnectWithin50.ReadPrivate(S(O))
+            Box.ConnectWithin50.Parse(S(O))
             O = O + 1
-            Box.ConnectBetweenMeans.ReadPrivate(S(O))
+            Box.ConnectBetweenMeans.Parse(S(O))
             O = O + 1
-            Box.ConnectWithinMeans.ReadPrivate(S(O))
+            Box.ConnectWithinMeans.Parse(S(O))
             O = O + 1
             GridLine1(0).Parse(S(O))
             O = O + 1
@@ -259,11 +259,11 @@ Partial Module BoxPlotModule
             GridLine2(1).Parse(S(O))
 
             O = O + 1
-            Grid75.ReadPrivate(S(O))
+            Grid75.Parse(S(O))
             O = O + 1
-            Grid50.ReadPrivate(S(O))
+            Grid50.Parse(S(O))
             O = O + 1
-            Grid25.ReadPrivate(S(O))
+            Grid25.Parse(S(O))
             O = O + 1
             Labs.ReadPrivate(S(O))
             R = 3
@@ -275,9 +275,9 @@ Partial Module BoxPlotModule
             LegendBP.ReadPrivate(S(O))
 
             O = O + 1
-            MedianLine.ReadPrivate(S(O))
+            MedianLine.Parse(S(O))
             O = O + 1
-            MedianSymbols.ReadPrivate(S(O))
+            MedianSymbols.Deserialize(S(O))
             O = O + 1
             Meta.ReadPrivate(S(O))
 
@@ -297,17 +297,17 @@ Partial Module BoxPlotModule
             O = O + 1
             PTile.ReadPrivate(S(O))
             O = O + 1
-            Box.Side(0).OutlierMildSymbols.ReadPrivate(S(O))
+            Box.Side(0).OutlierMildSymbols.Deserialize(S(O))
             O = O + 1
-            Box.Side(1).OutlierMildSymbols.ReadPrivate(S(O))
+            Box.Side(1).OutlierMildSymbols.Deserialize(S(O))
             O = O + 1
-            Box.Side(0).OutlierSevereSymbols.ReadPrivate(S(O))
+            Box.Side(0).OutlierSevereSymbols.Deserialize(S(O))
             O = O + 1
-            Box.Side(1).OutlierSevereSymbols.ReadPrivate(S(O))
+            Box.Side(1).OutlierSevereSymbols.Deserialize(S(O))
             O = O + 1
-            DotPlot.ReadPrivate(S(O))
+            DotPlot.Deserialize(S(O))
             O = O + 1
-            ExtraSymbols.ReadPrivate(S(O))
+            ExtraSymbols.Deserialize(S(O))
 
             O = O + 1
             Xfactor = MathHelper.ToDoubleOrDefault(ColorConversion.ToDouble2(S(O)), 0)
@@ -341,9 +341,9 @@ Partial Module BoxPlotModule
             O = O + 1
             Density.ShowBorder = CInt(ColorConversion.ToDouble2(S(O)))
             O = O + 1
-            Density.Border.ReadPrivate(S(O))
+            Density.Border.Parse(S(O))
             O = O + 1
-            Density.Fill.ReadPrivate(S(O))
+            Density.Fill.ParseText(S(O))
 
             '++++++++++++++++ Error Bar plot ++++++++++++++++
             O = O + 1
@@ -377,13 +377,13 @@ Partial Module BoxPlotModule
             O = O + 1
             ErrBar.ShowSymbol = CInt(ColorConversion.ToDouble2(S(O)))
             O = O + 1
-            ErrBar.Border.ReadPrivate(S(O))
+            ErrBar.Border.Parse(S(O))
             O = O + 1
-            ErrBar.Fill.ReadPrivate(S(O))
+            ErrBar.Fill.ParseText(S(O))
             O = O + 1
-            ErrBar.Line.ReadPrivate(S(O))
+            ErrBar.Line.Parse(S(O))
             O = O + 1
-            ErrBar.Sym.ReadPrivate(S(O))
+            ErrBar.Sym.Deserialize(S(O))
             O = O + 1
             HP.ReadPrivate(S(O))
             ' These eight fields exist only when the error-bar file version is 1 or more. Older
@@ -398,7 +398,7 @@ Partial Module BoxPlotModule
                 O = O + 1
                 ErrBar.RawDataPercentJitter = CInt(ColorConversion.ToDouble2(S(O)))
                 O = O + 1
-                ErrBar.RawSym.ReadPrivate(S(O))
+                ErrBar.RawSym.Deserialize(S(O))
                 O = O + 1
                 ErrBar.ErrorBarTypeMedian = CInt(ColorConversion.ToDouble2(S(O)))
                 O = O + 1

@@ -31,10 +31,10 @@ Partial Module ContourRenderer
     ContourPlot.Meta.AxisLoc(2) = ContourPlot.PlotData.Margin(2)
 
     'Add top axis titles
-    AxisRangeCalculator.CalcTitleHorizantal(ContourPlot.Meta.AxisLoc(2), _
+    AxisRangeCalculator.ReserveLabelSpace(ContourPlot.Meta.AxisLoc(2), _
     ContourPlot.Meta.Title1(2), g, ContourPlot.Labs.Title1(2))
 
-    AxisRangeCalculator.CalcTitleHorizantal(ContourPlot.Meta.AxisLoc(2), _
+    AxisRangeCalculator.ReserveLabelSpace(ContourPlot.Meta.AxisLoc(2), _
     ContourPlot.Meta.Title2(2), g, ContourPlot.Labs.Title2(2))
 
     'If the legend is top space for it
@@ -58,7 +58,7 @@ Partial Module ContourRenderer
     End If
 
     'Add top axis labels
-    AxisRangeCalculator.CalcTitleHorizantal(ContourPlot.Meta.AxisLoc(2), _
+    AxisRangeCalculator.ReserveLabelSpace(ContourPlot.Meta.AxisLoc(2), _
       ContourPlot.Meta.AxisLabelLoc(2), g, ContourPlot.Axis(2).Label)
 
 
@@ -182,7 +182,7 @@ Partial Module ContourRenderer
 
 
     'Always add for the bottom axis labels
-    AxisRangeCalculator.CalcTitleHorizantal(i, ContourPlot.Meta.AxisLabelLoc(3), g, ContourPlot.Axis(3).Label)
+    AxisRangeCalculator.ReserveLabelSpace(i, ContourPlot.Meta.AxisLabelLoc(3), g, ContourPlot.Axis(3).Label)
 
     'If the legend is at the bottom space for it
     If ContourPlot.Legend.ShowLegend <> 0 And _
@@ -203,8 +203,8 @@ Partial Module ContourRenderer
     End If
 
     'Add space for the titles
-    AxisRangeCalculator.CalcTitleHorizantal(i, ContourPlot.Meta.Title1(3), g, ContourPlot.Labs.Title1(3))
-    AxisRangeCalculator.CalcTitleHorizantal(i, ContourPlot.Meta.Title2(3), g, ContourPlot.Labs.Title2(3))
+    AxisRangeCalculator.ReserveLabelSpace(i, ContourPlot.Meta.Title1(3), g, ContourPlot.Labs.Title1(3))
+    AxisRangeCalculator.ReserveLabelSpace(i, ContourPlot.Meta.Title2(3), g, ContourPlot.Labs.Title2(3))
 
     ' i now holds the outer edge of the bottom titles. The outer margin is added only to Bottom.
     ContourPlot.Meta.iPlot(3) = i
@@ -216,10 +216,10 @@ Partial Module ContourRenderer
     ContourPlot.Meta.iPlot(0) = ContourPlot.Meta.AxisLoc(0)
 
     'Add the titles
-    AxisRangeCalculator.CalcTitleHorizantal(ContourPlot.Meta.AxisLoc(0), ContourPlot.Meta.Title1(0), _
+    AxisRangeCalculator.ReserveLabelSpace(ContourPlot.Meta.AxisLoc(0), ContourPlot.Meta.Title1(0), _
     g, ContourPlot.Labs.Title1(0))
 
-    AxisRangeCalculator.CalcTitleHorizantal(ContourPlot.Meta.AxisLoc(0), ContourPlot.Meta.Title2(0), _
+    AxisRangeCalculator.ReserveLabelSpace(ContourPlot.Meta.AxisLoc(0), ContourPlot.Meta.Title2(0), _
     g, ContourPlot.Labs.Title2(0))
 
     'Add the gradient legend if necessary
@@ -362,7 +362,7 @@ Partial Module ContourRenderer
           (TLabHeight + ContourPlot.Axis(0).Label.MarginBelow(RotationNdx))
 
       Else
-        AxisRangeCalculator.CalcTitleHorizantal(ContourPlot.Meta.AxisLoc(0), _
+        AxisRangeCalculator.ReserveLabelSpace(ContourPlot.Meta.AxisLoc(0), _
          ContourPlot.Meta.AxisLabelLoc(0), g, ContourPlot.Axis(0).Label)
 
       End If
@@ -508,7 +508,7 @@ Partial Module ContourRenderer
 
       Else
         'number of pixels needed for the right axis labels
-        AxisRangeCalculator.CalcTitleHorizantal(i, ContourPlot.Meta.AxisLabelLoc(1), _
+        AxisRangeCalculator.ReserveLabelSpace(i, ContourPlot.Meta.AxisLabelLoc(1), _
         g, ContourPlot.Axis(1).Label)
       End If
 
@@ -616,8 +616,8 @@ Partial Module ContourRenderer
 
 
     'Add space for the titles
-    AxisRangeCalculator.CalcTitleHorizantal(i, ContourPlot.Meta.Title1(1), g, ContourPlot.Labs.Title1(1))
-    AxisRangeCalculator.CalcTitleHorizantal(i, ContourPlot.Meta.Title2(1), g, ContourPlot.Labs.Title2(1))
+    AxisRangeCalculator.ReserveLabelSpace(i, ContourPlot.Meta.Title1(1), g, ContourPlot.Labs.Title1(1))
+    AxisRangeCalculator.ReserveLabelSpace(i, ContourPlot.Meta.Title2(1), g, ContourPlot.Labs.Title2(1))
 
     'Center the legend on the data area
     If ContourPlot.Legend.ShowLegend <> 0 And _

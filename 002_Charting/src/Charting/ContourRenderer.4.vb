@@ -128,8 +128,8 @@ Namespace Charting
 
                         legendFill.BrushType = 2
 
-                        Call LineRenderer.DrawFill(plot.GradientTransparency, legendFill, plot.GradientLegend.Left, plot.GradientLegend.Left + plot.GradientLegend.Width, gradTop, gradBottom, gr)
-                        If plot.GradientLegend.ShowFrame Then Call LineRenderer.DrawFrame(plot.GradientLegend.Line, plot.GradientLegend.Left, plot.GradientLegend.Left + plot.GradientLegend.Width, gradTop, gradBottom, gr)
+                        Call LineRenderer.FillLegendArea(plot.GradientTransparency, legendFill, plot.GradientLegend.Left, plot.GradientLegend.Left + plot.GradientLegend.Width, gradTop, gradBottom, gr)
+                        If plot.GradientLegend.ShowFrame Then Call LineRenderer.DrawLegendFrame(plot.GradientLegend.Line, plot.GradientLegend.Left, plot.GradientLegend.Left + plot.GradientLegend.Width, gradTop, gradBottom, gr)
 
                         If plot.GradientLegend.ShowLabels Then
                             For labelIndex = 1 To plot.GradientLegend.NumGradientLabels
@@ -402,8 +402,8 @@ Namespace Charting
                 legendRight = plot.Legend.Left + plot.Legend.Width
                 legendBottom = plot.Legend.Top + plot.Legend.Height
 
-                If plot.Legend.ShowFill Then Call LineRenderer.DrawFill(plot.Legend.Transparency, plot.Legend.Fill, legendLeft, legendRight, plot.Legend.Top, legendBottom, gr)
-                If plot.Legend.ShowFrame Then Call LineRenderer.DrawFrame(plot.Legend.Frame, legendLeft, legendRight, plot.Legend.Top, legendBottom, gr)
+                If plot.Legend.ShowFill Then Call LineRenderer.FillLegendArea(plot.Legend.Transparency, plot.Legend.Fill, legendLeft, legendRight, plot.Legend.Top, legendBottom, gr)
+                If plot.Legend.ShowFrame Then Call LineRenderer.DrawLegendFrame(plot.Legend.Frame, legendLeft, legendRight, plot.Legend.Top, legendBottom, gr)
                 ' Sections are laid out before the entries are drawn, and both use stage 3.
                 Call LegendLayout.LayoutLegendSections(3, plot.Legend, gr)
                 ' draw data in legend

@@ -242,7 +242,7 @@ Partial Module ContourRenderer
                 ' Automatic decimals come from the Z axis range, so every contour label shares the
                 ' same number of decimals.
                 If R.Format.DecimalsAuto Then
-                    LineRenderer.Make_NumDecimals(ZAxis.Ref.Minimum, ZAxis.Ref.Maximum, R.Format)
+                    LineRenderer.SetAutoDecimals(ZAxis.Ref.Minimum, ZAxis.Ref.Maximum, R.Format)
                 Else
                     R.Format.NumDecimals = R.Format.NumCustomDecimals
                 End If

@@ -115,7 +115,7 @@ Namespace Charting
 
                     ' Symbol Block
                     ShowDataSymbol = Enums._YesNo.No
-                    LineRenderer.SetSymbolStructureValues(DataSymbol, CType(-3, Enums._SymbolShapes), Color.Yellow)
+                    LineRenderer.InitializeSymbol(DataSymbol, CType(-3, Enums._SymbolShapes), Color.Yellow)
 
                     ExtraSymbols.ShowSymbols = Enums._YesNo.Yes
 

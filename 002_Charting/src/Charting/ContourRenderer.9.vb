@@ -36,7 +36,7 @@ Partial Module ContourRenderer
             ' TString(0) is never read.
             iField = 0
 
-            ChartHelpers.InitAxes(3, Axis)
+            ChartHelpers.InitializeAxes(3, Axis)
             ' Each grid line array holds exactly two entries, matching the four fixed grid line
             ' fields read below.
             ReDim GridLine1(1)

@@ -264,10 +264,10 @@ Friend Sub RenderContour( _
       e.Meta.Min(e.Meta.iY) = e.Axis(0).Ref.Minimum
 
       'Determine vertical and horizontal title parameters
-      LineRenderer.SetVEndTitles(e.Axis(0), gr, 0.0)
-      LineRenderer.SetVEndTitles(e.Axis(1), gr, 0.0)
-      LineRenderer.SetVEndTitles(e.Axis(3), gr, 0.0)
-      LineRenderer.SetVEndTitles(e.Axis(2), gr, 0.0)
+      LineRenderer.FindAxisOrigin(e.Axis(0), gr, 0.0)
+      LineRenderer.FindAxisOrigin(e.Axis(1), gr, 0.0)
+      LineRenderer.FindAxisOrigin(e.Axis(3), gr, 0.0)
+      LineRenderer.FindAxisOrigin(e.Axis(2), gr, 0.0)
 
 
       ' Compute the contour lines
@@ -308,7 +308,7 @@ Friend Sub RenderContour( _
           e.GradientLegend.LabelMaxLength = 0
           e.GradientLegend.LabelMaxHeight = 0
           If e.GradientLegend.LabelFormat.DecimalsAuto Then
-            Call LineRenderer.Auto_Format(LabelStartVal, LabelEndVal, e.GradientLegend.LabelFormat)
+            Call LineRenderer.SetAutoDecimals(LabelStartVal, LabelEndVal, e.GradientLegend.LabelFormat)
           Else
             e.GradientLegend.LabelFormat.NumDecimals = e.GradientLegend.LabelFormat.NumCustomDecimals
           End If
@@ -336,7 +336,7 @@ Friend Sub RenderContour( _
       Dim MaxV As Double = e.ZAxis.Ref.Maximum
 
       If e.LegendValueFormat.DecimalsAuto Then
-        Call LineRenderer.Auto_Format(MinV, MaxV, e.LegendValueFormat)
+        Call LineRenderer.SetAutoDecimals(MinV, MaxV, e.LegendValueFormat)
       Else
         e.LegendValueFormat.NumDecimals = e.LegendValueFormat.NumCustomDecimals
       End If
@@ -381,12 +381,12 @@ Friend Sub RenderContour( _
 
       ' Draw the background fill
       If e.PlotData.ShowBackgroundFill Then
-        LineRenderer.DrawFillPts(e.PlotData.BackgroundTransparency, e.PlotData.BackgroundFill, 0, e.Meta.RightEdge, 0, e.Meta.Bottom, gr)
+        LineRenderer.FillLegendArea(e.PlotData.BackgroundTransparency, e.PlotData.BackgroundFill, 0, e.Meta.RightEdge, 0, e.Meta.Bottom, gr)
       End If
 
       ' Draw the background box
       If e.PlotData.ShowBackgroundFrame Then
-        LineRenderer.DrawFrame(e.PlotData.BackgroundFrame, 0, e.Meta.RightEdge, 0, e.Meta.Bottom, gr)
+        LineRenderer.DrawLegendFrame(e.PlotData.BackgroundFrame, 0, e.Meta.RightEdge, 0, e.Meta.Bottom, gr)
       End If
 
 
@@ -396,7 +396,7 @@ Friend Sub RenderContour( _
       y1 = e.Meta.AxisLoc(2) - e.Meta.iExtend(3)
       y2 = e.Meta.AxisLoc(3) + e.Meta.iExtend(2)
       If e.PlotData.ShowInteriorFill Then
-        LineRenderer.DrawFillPts(e.PlotData.InteriorTransparency, e.PlotData.InteriorFill, x1, x2, y1, y2, gr)
+        LineRenderer.FillLegendArea(e.PlotData.InteriorTransparency, e.PlotData.InteriorFill, x1, x2, y1, y2, gr)
       End If
 
       ' Determine the intercept and slope of the axis scales
@@ -438,7 +438,7 @@ Friend Sub RenderContour( _
 
       ' inds maps each order slot to a plot element code, and the draw loop below reads it through
       ' e.Order.
-      AxisRangeCalculator.SortMajorMinor(0, NumInds, inds)
+      AxisRangeCalculator.GetPaintOrder(0, NumInds, inds)
 
 
       ' Draw each plot element in order
@@ -460,10 +460,10 @@ Friend Sub RenderContour( _
 
           Case Is = _Plot_Order.Horizontal_Reference_Box
             If e.Axis(2).Ref.Active Then
-              AxisGeometry.MidPtRef(e.Axis(2), gr)
+              AxisGeometry.DrawTickLabels(e.Axis(2), gr)
             End If
             If e.Axis(3).Ref.Active Then
-              AxisGeometry.MidPtRef(e.Axis(3), gr)
+              AxisGeometry.DrawTickLabels(e.Axis(3), gr)
             End If
 
           Case Is = _Plot_Order.Horizontal_Reference_Line
@@ -537,11 +537,11 @@ Friend Sub RenderContour( _
 
           Case Is = _Plot_Order.Vertical_Reference_Box
             If e.Axis(0).Ref.Active Then
-              AxisGeometry.MidPtRef(e.Axis(0), gr)
+              AxisGeometry.DrawTickLabels(e.Axis(0), gr)
             End If
 
             If e.Axis(1).Ref.Active Then
-              AxisGeometry.MidPtRef(e.Axis(1), gr)
+              AxisGeometry.DrawTickLabels(e.Axis(1), gr)
             End If
 
           Case Is = _Plot_Order.Vertical_Reference_Line
@@ -641,7 +641,7 @@ Friend Sub RenderContour( _
 
             ' Horizontal titles are placed using the axis span and the plot bounds in iPlot. The
             ' axis labels below pass the axis span for both.
-            ChartHelpers.SingleTitleScreenPrintCalc(e.Meta.AxisLoc(0), _
+            ChartHelpers.PlaceTitle(e.Meta.AxisLoc(0), _
                                        e.Meta.AxisLoc(1), _
                                        e.Meta.iPlot(0), _
                                        e.Meta.iPlot(1), _
@@ -649,7 +649,7 @@ Friend Sub RenderContour( _
                                        2, _
                                        e.Labs.Title1(2), gr)
 
-            ChartHelpers.SingleTitleScreenPrintCalc(e.Meta.AxisLoc(0), _
+            ChartHelpers.PlaceTitle(e.Meta.AxisLoc(0), _
                                        e.Meta.AxisLoc(1), _
                                        e.Meta.iPlot(0), _
                                        e.Meta.iPlot(1), _
@@ -658,7 +658,7 @@ Friend Sub RenderContour( _
                                        e.Labs.Title2(2), gr)
 
 
-            ChartHelpers.SingleTitleScreenPrintCalc(e.Meta.AxisLoc(0), _
+            ChartHelpers.PlaceTitle(e.Meta.AxisLoc(0), _
                                        e.Meta.AxisLoc(1), _
                                        e.Meta.iPlot(0), _
                                        e.Meta.iPlot(1), _
@@ -666,7 +666,7 @@ Friend Sub RenderContour( _
                                        3, _
                                        e.Labs.Title1(3), gr)
 
-            ChartHelpers.SingleTitleScreenPrintCalc(e.Meta.AxisLoc(0), _
+            ChartHelpers.PlaceTitle(e.Meta.AxisLoc(0), _
                                        e.Meta.AxisLoc(1), _
                                        e.Meta.iPlot(0), _
                                        e.Meta.iPlot(1), _
@@ -675,26 +675,26 @@ Friend Sub RenderContour( _
                                        e.Labs.Title2(3), gr)
 
 
-            ChartHelpers.DoubleTitleScreenPrint(e.Meta.Title1(0), _
+            ChartHelpers.DrawTitle(e.Meta.Title1(0), _
                                    e.Meta.AxisLoc(2), _
                                    e.Meta.AxisLoc(3), _
                                    0, _
                                    e.Labs.Title1(0), gr)
 
-            ChartHelpers.DoubleTitleScreenPrint(e.Meta.Title2(0), _
+            ChartHelpers.DrawTitle(e.Meta.Title2(0), _
                                    e.Meta.AxisLoc(2), _
                                    e.Meta.AxisLoc(3), _
                                    0, _
                                    e.Labs.Title2(0), gr)
 
 
-            ChartHelpers.DoubleTitleScreenPrint(e.Meta.Title1(1), _
+            ChartHelpers.DrawTitle(e.Meta.Title1(1), _
                                    e.Meta.AxisLoc(2), _
                                    e.Meta.AxisLoc(3), _
                                    1, _
                                    e.Labs.Title1(1), gr)
 
-            ChartHelpers.DoubleTitleScreenPrint(e.Meta.Title2(1), _
+            ChartHelpers.DrawTitle(e.Meta.Title2(1), _
                                    e.Meta.AxisLoc(2), _
                                    e.Meta.AxisLoc(3), _
                                    1, _
@@ -703,7 +703,7 @@ Friend Sub RenderContour( _
           Case Is = _Plot_Order.Axis_Labels
 
 
-            ChartHelpers.SingleTitleScreenPrintCalc(e.Meta.AxisLoc(0), _
+            ChartHelpers.PlaceTitle(e.Meta.AxisLoc(0), _
                                        e.Meta.AxisLoc(1), _
                                        e.Meta.AxisLoc(0), _
                                        e.Meta.AxisLoc(1), _
@@ -712,7 +712,7 @@ Friend Sub RenderContour( _
                                        e.Axis(2).Label, gr)
 
 
-            ChartHelpers.SingleTitleScreenPrintCalc(e.Meta.AxisLoc(0), _
+            ChartHelpers.PlaceTitle(e.Meta.AxisLoc(0), _
                                        e.Meta.AxisLoc(1), _
                                        e.Meta.AxisLoc(0), _
                                        e.Meta.AxisLoc(1), _
@@ -720,14 +720,14 @@ Friend Sub RenderContour( _
                                        3, _
                                        e.Axis(3).Label, gr)
 
-            ChartHelpers.DoubleTitleScreenPrint(e.Meta.AxisLabelLoc(0), _
+            ChartHelpers.DrawTitle(e.Meta.AxisLabelLoc(0), _
                                    e.Meta.AxisLoc(2), _
                                    e.Meta.AxisLoc(3), _
                                    0, _
                                    e.Axis(0).Label, gr)
 
 
-            ChartHelpers.DoubleTitleScreenPrint(e.Meta.AxisLabelLoc(1), _
+            ChartHelpers.DrawTitle(e.Meta.AxisLabelLoc(1), _
                                    e.Meta.AxisLoc(2), _
                                    e.Meta.AxisLoc(3), _
                                    1, _

@@ -281,11 +281,11 @@ Partial Module KMPlotHelpers
             'fill shade the legend
             If P.Legend.ShowFill <> 0 Then
                 ' The fill is drawn before the frame, so the frame stays visible on top of it.
-                LineRenderer.FillRectangle(P.Legend.Transparency, P.Legend.Fill, LegendLeft, LegendRight, P.Legend.Top, LegendBottom, g)
+                LineRenderer.FillLegendArea(P.Legend.Transparency, P.Legend.Fill, LegendLeft, LegendRight, P.Legend.Top, LegendBottom, g)
             End If
             'draw legend frame
             If P.Legend.ShowFrame <> 0 Then
-                LineRenderer.DrawFrame(P.Legend.Frame, LegendLeft, LegendRight, P.Legend.Top, LegendBottom, g)
+                LineRenderer.DrawLegendFrame(P.Legend.Frame, LegendLeft, LegendRight, P.Legend.Top, LegendBottom, g)
             End If
             'write legend title
             LegendLayout.LayoutLegendSections(3, P.Legend, g)
@@ -510,8 +510,8 @@ Partial Module KMPlotHelpers
     Private Sub SyncAxisVisibility(ByRef P As KMPlotType)
         ' Axis 3 takes ShowAxis 0 and 1, while axis 0 takes ShowAxis 3 and 2, in that order. The
         ' pairing is positional, so changing an index moves visibility to a different axis line.
-        ChartAxisHelpers.SwitchAxisLines(P.Axis(3).Line.Active, P.Axis(3).Ref.Active, P.Meta.ShowAxis(0), P.Meta.ShowAxis(1))
-        ChartAxisHelpers.SwitchAxisLines(P.Axis(0).Line.Active, P.Axis(0).Ref.Active, P.Meta.ShowAxis(3), P.Meta.ShowAxis(2))
+        ChartAxisHelpers.DoubleLineAxisAdj(P.Axis(3).Line.Active, P.Axis(3).Ref.Active, P.Meta.ShowAxis(0), P.Meta.ShowAxis(1))
+        ChartAxisHelpers.DoubleLineAxisAdj(P.Axis(0).Line.Active, P.Axis(0).Ref.Active, P.Meta.ShowAxis(3), P.Meta.ShowAxis(2))
     End Sub
 
 #End Region

@@ -41,9 +41,9 @@ Partial Module KMPlotHelpers
 
         d.Meta.AxisLoc(2) = d.PD.Margin(2)
 
-        AxisRangeCalculator.LabVertAxis(d.Meta.AxisLoc(2), d.Meta.Title1(2), e, d.Labs.Title1(2))
+        AxisRangeCalculator.ReserveLabelSpace(d.Meta.AxisLoc(2), d.Meta.Title1(2), e, d.Labs.Title1(2))
 
-        AxisRangeCalculator.LabVertAxis(d.Meta.AxisLoc(2), d.Meta.Title2(2), e, d.Labs.Title2(2))
+        AxisRangeCalculator.ReserveLabelSpace(d.Meta.AxisLoc(2), d.Meta.Title2(2), e, d.Labs.Title2(2))
 
         ' Legend at top
         If d.Legend.ShowLegend <> 0 And d.Legend.Inside = 0 Then
@@ -58,7 +58,7 @@ Partial Module KMPlotHelpers
         End If
 
         ' X axis - top labels
-        AxisRangeCalculator.LabVertAxis(d.Meta.AxisLoc(2), d.Meta.AxisLabelLoc(2), e, d.Axis(2).Label)
+        AxisRangeCalculator.ReserveLabelSpace(d.Meta.AxisLoc(2), d.Meta.AxisLabelLoc(2), e, d.Axis(2).Label)
 
 
         With d.Axis(2).Ref
@@ -80,7 +80,7 @@ Partial Module KMPlotHelpers
         i = GeometryUtil.GetTic(d.Axis(2).TickMajor)
         j = GeometryUtil.GetTic(d.Axis(2).TickMinor)
         d.Axis(2).DataTickLength = 0
-        d.Meta.AxisLoc(2) = d.Meta.AxisLoc(2) + MathHelper.TickAxisExtent(i, j, d.Axis(2).DataTickLength)
+        d.Meta.AxisLoc(2) = d.Meta.AxisLoc(2) + MathHelper.ScaleValue(i, j, d.Axis(2).DataTickLength)
 
         ' Half the line width is added because AxisLineLoc is taken as the line centre. CInt
         ' rounds halves to even, so widths 3 and 5 both add 2.
@@ -111,7 +111,7 @@ Partial Module KMPlotHelpers
         i = GeometryUtil.GetTic(d.Axis(3).TickMajor)
         j = GeometryUtil.GetTic(d.Axis(3).TickMinor)
         d.Axis(3).DataTickLength = 0
-        ir = ir + MathHelper.TickAxisExtent(i, j, d.Axis(3).DataTickLength)
+        ir = ir + MathHelper.ScaleValue(i, j, d.Axis(3).DataTickLength)
 
         With d.Axis(3).Ref
             If .Active <> 0 Then
@@ -126,7 +126,7 @@ Partial Module KMPlotHelpers
         End With
 
         ' X axis - bottom label
-        AxisRangeCalculator.LabVertAxis(ir, d.Meta.AxisLabelLoc(3), e, d.Axis(3).Label)
+        AxisRangeCalculator.ReserveLabelSpace(ir, d.Meta.AxisLabelLoc(3), e, d.Axis(3).Label)
 
         If d.Legend.ShowLegend <> 0 And d.Legend.Inside = 0 Then
             Select Case d.Legend.Position
@@ -139,9 +139,9 @@ Partial Module KMPlotHelpers
 
 
         ' X axis - bottom labels
-        AxisRangeCalculator.LabVertAxis(ir, d.Meta.Title1(3), e, d.Labs.Title1(3))
+        AxisRangeCalculator.ReserveLabelSpace(ir, d.Meta.Title1(3), e, d.Labs.Title1(3))
 
-        AxisRangeCalculator.LabVertAxis(ir, d.Meta.Title2(3), e, d.Labs.Title2(3))
+        AxisRangeCalculator.ReserveLabelSpace(ir, d.Meta.Title2(3), e, d.Labs.Title2(3))
 
         d.Meta.iPlot(3) = ir
 
@@ -154,9 +154,9 @@ Partial Module KMPlotHelpers
 
         d.Meta.iPlot(0) = d.Meta.AxisLoc(0)
 
-        AxisRangeCalculator.LabVertAxis(d.Meta.AxisLoc(0), d.Meta.Title1(0), e, d.Labs.Title1(0))
+        AxisRangeCalculator.ReserveLabelSpace(d.Meta.AxisLoc(0), d.Meta.Title1(0), e, d.Labs.Title1(0))
 
-        AxisRangeCalculator.LabVertAxis(d.Meta.AxisLoc(0), d.Meta.Title2(0), e, d.Labs.Title2(0))
+        AxisRangeCalculator.ReserveLabelSpace(d.Meta.AxisLoc(0), d.Meta.Title2(0), e, d.Labs.Title2(0))
 
 
         ' Positions 13 and 15 also reserved a band above or below, so a corner legend takes both a
@@ -177,12 +177,12 @@ Partial Module KMPlotHelpers
             ' Rotation 3 takes a separate path. The label's TH sets the band width, and its
             ' vertical position is set only after the data area is sized.
             If d.Axis(0).Label.Rotation(idr) = 3 Then
-                AxisGeometry.GetLabelDimensionsForAxis(d.Axis(0).Label, TH, TW, e)
+                AxisGeometry.LabelRotExtent(d.Axis(0).Label, TH, TW, e)
                 d.Meta.AxisLoc(0) = d.Meta.AxisLoc(0) + d.Axis(0).Label.MarginAbove(idr)
                 d.Meta.AxisLabelLoc(0) = d.Meta.AxisLoc(0)
                 d.Meta.AxisLoc(0) = d.Meta.AxisLoc(0) + (TH + d.Axis(0).Label.MarginBelow(idr))
             Else
-                AxisRangeCalculator.LabVertAxis(d.Meta.AxisLoc(0), d.Meta.AxisLabelLoc(0), e, d.Axis(0).Label)
+                AxisRangeCalculator.ReserveLabelSpace(d.Meta.AxisLoc(0), d.Meta.AxisLabelLoc(0), e, d.Axis(0).Label)
             End If
         End If
 
@@ -211,7 +211,7 @@ Partial Module KMPlotHelpers
 
         d.Axis(0).DataTickLength = 0
 
-        d.Meta.AxisLoc(0) = d.Meta.AxisLoc(0) + MathHelper.TickAxisExtent(i, j, d.Axis(0).DataTickLength)
+        d.Meta.AxisLoc(0) = d.Meta.AxisLoc(0) + MathHelper.ScaleValue(i, j, d.Axis(0).DataTickLength)
 
         If d.Axis(0).Line.Active <> 0 Then d.Meta.AxisLoc(0) = CInt(d.Meta.AxisLoc(0) + d.Axis(0).Line.Group(0).Style.Width / 2)
 
@@ -229,7 +229,7 @@ Partial Module KMPlotHelpers
         i = GeometryUtil.GetTic(d.Axis(1).TickMajor)
         j = GeometryUtil.GetTic(d.Axis(1).TickMinor)
         d.Axis(1).DataTickLength = 0
-        jr = jr + MathHelper.TickAxisExtent(i, j, d.Axis(1).DataTickLength)
+        jr = jr + MathHelper.ScaleValue(i, j, d.Axis(1).DataTickLength)
 
         If d.Axis(1).Line.Active <> 0 Then jr = CInt(jr + d.Axis(1).Line.Group(0).Style.Width / 2)
 
@@ -253,12 +253,12 @@ Partial Module KMPlotHelpers
         If (Len(d.Axis(1).Label.Text) > 0) And d.Axis(1).Label.Active Then
             idr = d.Axis(1).Label.LayType
             If d.Axis(1).Label.Rotation(idr) = 3 Then
-                AxisGeometry.GetLabelDimensionsForAxis(d.Axis(1).Label, TH, TW, e)
+                AxisGeometry.LabelRotExtent(d.Axis(1).Label, TH, TW, e)
                 jr = jr + d.Axis(1).Label.MarginAbove(idr)
                 d.Meta.AxisLabelLoc(1) = jr
                 jr = jr + TH + d.Axis(1).Label.MarginBelow(idr)
             Else
-                AxisRangeCalculator.LabVertAxis(jr, d.Meta.AxisLabelLoc(1), e, d.Axis(1).Label)
+                AxisRangeCalculator.ReserveLabelSpace(jr, d.Meta.AxisLabelLoc(1), e, d.Axis(1).Label)
             End If
         End If
 
@@ -273,9 +273,9 @@ Partial Module KMPlotHelpers
 
         ' Y axis - right
 
-        AxisRangeCalculator.LabVertAxis(jr, d.Meta.Title1(1), e, d.Labs.Title1(1))
+        AxisRangeCalculator.ReserveLabelSpace(jr, d.Meta.Title1(1), e, d.Labs.Title1(1))
 
-        AxisRangeCalculator.LabVertAxis(jr, d.Meta.Title2(1), e, d.Labs.Title2(1))
+        AxisRangeCalculator.ReserveLabelSpace(jr, d.Meta.Title2(1), e, d.Labs.Title2(1))
 
         ' Position 12 is centred over the data area whether or not Inside is set. A legend larger
         ' than the space is pinned to the top or left data edge and overflows down or right.
@@ -425,7 +425,7 @@ Partial Module KMPlotHelpers
         ' label on the top edge, the middle or the bottom edge of the data area. Example:
         ' AxisLoc(2) 50, AxisLoc(3) 350 and BkgHeight 40 with HortAlign 1 give 200 − 20 = 180.
         If (d.Axis(0).Label.Rotation(idr) = 3) Then
-            AxisGeometry.GetLabelDimensionsForAxis(d.Axis(0).Label, BkgWidth, BkgHeight, e)
+            AxisGeometry.LabelRotExtent(d.Axis(0).Label, BkgWidth, BkgHeight, e)
             Select Case d.Axis(0).Label.HortAlign(idr)
                 Case 0
                     d.Axis(0).Label.VertPosition(idr) = CInt(d.Meta.AxisLoc(2) - (BkgHeight / 2))
@@ -439,7 +439,7 @@ Partial Module KMPlotHelpers
         'RIGHT AXIS (index=1)
         idr = d.Axis(0).Label.LayType
         If (d.Axis(1).Label.Rotation(idr) = 3) Then
-            AxisGeometry.GetLabelDimensionsForAxis(d.Axis(1).Label, BkgWidth, BkgHeight, e)
+            AxisGeometry.LabelRotExtent(d.Axis(1).Label, BkgWidth, BkgHeight, e)
             Select Case d.Axis(1).Label.HortAlign(idr)
                 Case 0
                     d.Axis(1).Label.VertPosition(idr) = CInt((d.Meta.AxisLoc(2) - (BkgHeight / 2)))

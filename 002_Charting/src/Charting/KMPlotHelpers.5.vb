@@ -271,7 +271,7 @@ Partial Module KMPlotHelpers
 							axisMin = yAxis.Ref.Minimum
 							axisMax = yAxis.Ref.Maximum
 					End Select
-					LineRenderer.SetAutoNumberDecimals(axisMin, axisMax, refVals.Format)
+					LineRenderer.SetAutoDecimals(axisMin, axisMax, refVals.Format)
 				Else
 					refVals.Format.NumDecimals = refVals.Format.NumCustomDecimals
 				End If

@@ -40,7 +40,7 @@ Partial Module KMPlotHelpers
 
                 I = 0
 
-                ChartHelpers.AllocateAxes(3, Axis)
+                ChartHelpers.InitializeAxes(3, Axis)
                 ReDim GridLine1(1)
                 ReDim GridLine2(1)
 
@@ -144,11 +144,11 @@ Partial Module KMPlotHelpers
                             I = I + 1
                             .PlotLine.Parse(Parsed(I))
                             I = I + 1
-                            .PlotLineShade.Parse(Parsed(I))
+                            .PlotLineShade.ParseText(Parsed(I))
                             I = I + 1
                             .CLLine.Parse(Parsed(I))
                             I = I + 1
-                            .CLShade.Parse(Parsed(I))
+                            .CLShade.ParseText(Parsed(I))
                         End With
                     Next J
 

@@ -404,12 +404,12 @@ Partial Friend Module KMPlotHelpers
                     Next iLine
                 End If
 
-                LineRenderer.DrawAxis(L.Axis(0), Gr, 0.0#)
-                LineRenderer.DrawAxis(L.Axis(1), Gr, 0.0#)
-                LineRenderer.DrawAxis(L.Axis(3), Gr, 0.0#)
-                LineRenderer.DrawAxis(L.Axis(2), Gr, 0.0#)
+                LineRenderer.FindAxisOrigin(L.Axis(0), Gr, 0.0#)
+                LineRenderer.FindAxisOrigin(L.Axis(1), Gr, 0.0#)
+                LineRenderer.FindAxisOrigin(L.Axis(3), Gr, 0.0#)
+                LineRenderer.FindAxisOrigin(L.Axis(2), Gr, 0.0#)
 
-                AxisRangeCalculator.CalcExtraLines(L.NumExtraLines, L.ExtraLines, L.ExtraLineAddEnds, L.GridLine1(0), L.GridLine2(0), L.GridLine1(1), L.GridLine2(1))
+                AxisRangeCalculator.InitExtraLines(L.NumExtraLines, L.ExtraLines, L.ExtraLineAddEnds, L.GridLine1(0), L.GridLine2(0), L.GridLine1(1), L.GridLine2(1))
 
                 For iGroup = 1 To ng
                     L.Legend.GLab(iGroup).ShowGroup = (GroupData(1).Groups(iGroup).NumDataPoints > 0)
@@ -457,15 +457,15 @@ Partial Friend Module KMPlotHelpers
 
                 LayoutPlotArea(L, Gr)
 
-                If L.PD.ShowBackgroundFill <> 0 Then LineRenderer.FillBoxGDI(L.PD.BackgroundTransparency, L.PD.BackgroundFill, 0, L.Meta.RightEdge, 0, L.Meta.Bottom, Gr)
-                If L.PD.ShowBackgroundFrame <> 0 Then LineRenderer.DrawBoxGDI(L.PD.BackgroundFrame, 0, L.Meta.RightEdge, 0, L.Meta.Bottom, Gr)
+                If L.PD.ShowBackgroundFill <> 0 Then LineRenderer.FillLegendArea(L.PD.BackgroundTransparency, L.PD.BackgroundFill, 0, L.Meta.RightEdge, 0, L.Meta.Bottom, Gr)
+                If L.PD.ShowBackgroundFrame <> 0 Then LineRenderer.DrawLegendFrame(L.PD.BackgroundFrame, 0, L.Meta.RightEdge, 0, L.Meta.Bottom, Gr)
                 ' The interior box is the axis locations widened by each axis extension.
                 XL = L.Meta.AxisLoc(0) - L.Meta.iExtend(0)
                 XR = L.Meta.AxisLoc(1) + L.Meta.iExtend(1)
                 YL = L.Meta.AxisLoc(2) - L.Meta.iExtend(3)
                 YH = L.Meta.AxisLoc(3) + L.Meta.iExtend(2)
 
-                If L.PD.ShowInteriorFill <> 0 Then LineRenderer.FillBoxGDI(L.PD.InteriorTransparency, L.PD.InteriorFill, XL, XR, YL, YH, Gr)
+                If L.PD.ShowInteriorFill <> 0 Then LineRenderer.FillLegendArea(L.PD.InteriorTransparency, L.PD.InteriorFill, XL, XR, YL, YH, Gr)
                 ' This must follow LayoutPlotArea, which places AxisLoc. Y passes the axis
                 ' locations in the reverse order to X, so the Y minimum maps to AxisLoc(3).
                 AxisGeometry.ComputeSlopeIntercept(L.Meta.Min(L.Meta.iY), L.Meta.Max(L.Meta.iY), L.Meta.AxisLoc(3), L.Meta.AxisLoc(2), L.Meta.Intercept(L.Meta.iY), L.Meta.Slope(L.Meta.iY))
@@ -503,11 +503,11 @@ Partial Friend Module KMPlotHelpers
                         Case 5
 
                             If L.Axis(2).Ref.Active <> 0 Then
-                                AxisGeometry.DrawGridGDI(L.Axis(2), Gr)
+                                AxisGeometry.DrawTickLabels(L.Axis(2), Gr)
                             End If
 
                             If L.Axis(3).Ref.Active <> 0 Then
-                                AxisGeometry.DrawGridGDI(L.Axis(3), Gr)
+                                AxisGeometry.DrawTickLabels(L.Axis(3), Gr)
                             End If
                         Case 4
 
@@ -558,11 +558,11 @@ Partial Friend Module KMPlotHelpers
                         Case 8
 
                             If L.Axis(0).Ref.Active <> 0 Then
-                                AxisGeometry.DrawGridGDI(L.Axis(0), Gr)
+                                AxisGeometry.DrawTickLabels(L.Axis(0), Gr)
                             End If
 
                             If L.Axis(1).Ref.Active <> 0 Then
-                                AxisGeometry.DrawGridGDI(L.Axis(1), Gr)
+                                AxisGeometry.DrawTickLabels(L.Axis(1), Gr)
                             End If
                         Case 7
 
@@ -675,21 +675,21 @@ Partial Friend Module KMPlotHelpers
                             End If
                         Case 0
                             'titles
-                            ChartHelpers.DrawTitleItemGDI(L.Meta.AxisLoc(0), L.Meta.AxisLoc(1), L.Meta.iPlot(0), L.Meta.iPlot(1), L.Meta.Title1(2), 2, L.Labs.Title1(2), Gr)
-                            ChartHelpers.DrawTitleItemGDI(L.Meta.AxisLoc(0), L.Meta.AxisLoc(1), L.Meta.iPlot(0), L.Meta.iPlot(1), L.Meta.Title2(2), 2, L.Labs.Title2(2), Gr)
-                            ChartHelpers.DrawTitleItemGDI(L.Meta.AxisLoc(0), L.Meta.AxisLoc(1), L.Meta.iPlot(0), L.Meta.iPlot(1), L.Meta.Title1(3), 3, L.Labs.Title1(3), Gr)
-                            ChartHelpers.DrawTitleItemGDI(L.Meta.AxisLoc(0), L.Meta.AxisLoc(1), L.Meta.iPlot(0), L.Meta.iPlot(1), L.Meta.Title2(3), 3, L.Labs.Title2(3), Gr)
+                            ChartHelpers.PlaceTitle(L.Meta.AxisLoc(0), L.Meta.AxisLoc(1), L.Meta.iPlot(0), L.Meta.iPlot(1), L.Meta.Title1(2), 2, L.Labs.Title1(2), Gr)
+                            ChartHelpers.PlaceTitle(L.Meta.AxisLoc(0), L.Meta.AxisLoc(1), L.Meta.iPlot(0), L.Meta.iPlot(1), L.Meta.Title2(2), 2, L.Labs.Title2(2), Gr)
+                            ChartHelpers.PlaceTitle(L.Meta.AxisLoc(0), L.Meta.AxisLoc(1), L.Meta.iPlot(0), L.Meta.iPlot(1), L.Meta.Title1(3), 3, L.Labs.Title1(3), Gr)
+                            ChartHelpers.PlaceTitle(L.Meta.AxisLoc(0), L.Meta.AxisLoc(1), L.Meta.iPlot(0), L.Meta.iPlot(1), L.Meta.Title2(3), 3, L.Labs.Title2(3), Gr)
 
-                            ChartHelpers.DrawTitleItemOnBoundingAxisGDI(L.Meta.Title1(0), L.Meta.AxisLoc(2), L.Meta.AxisLoc(3), 0, L.Labs.Title1(0), Gr)
-                            ChartHelpers.DrawTitleItemOnBoundingAxisGDI(L.Meta.Title2(0), L.Meta.AxisLoc(2), L.Meta.AxisLoc(3), 0, L.Labs.Title2(0), Gr)
+                            ChartHelpers.DrawTitle(L.Meta.Title1(0), L.Meta.AxisLoc(2), L.Meta.AxisLoc(3), 0, L.Labs.Title1(0), Gr)
+                            ChartHelpers.DrawTitle(L.Meta.Title2(0), L.Meta.AxisLoc(2), L.Meta.AxisLoc(3), 0, L.Labs.Title2(0), Gr)
 
-                            ChartHelpers.DrawTitleItemOnBoundingAxisGDI(L.Meta.Title1(1), L.Meta.AxisLoc(2), L.Meta.AxisLoc(3), 1, L.Labs.Title1(1), Gr)
-                            ChartHelpers.DrawTitleItemOnBoundingAxisGDI(L.Meta.Title2(1), L.Meta.AxisLoc(2), L.Meta.AxisLoc(3), 1, L.Labs.Title2(1), Gr)
+                            ChartHelpers.DrawTitle(L.Meta.Title1(1), L.Meta.AxisLoc(2), L.Meta.AxisLoc(3), 1, L.Labs.Title1(1), Gr)
+                            ChartHelpers.DrawTitle(L.Meta.Title2(1), L.Meta.AxisLoc(2), L.Meta.AxisLoc(3), 1, L.Labs.Title2(1), Gr)
                         Case 1
-                            ChartHelpers.DrawTitleItemGDI(L.Meta.AxisLoc(0), L.Meta.AxisLoc(1), L.Meta.AxisLoc(0), L.Meta.AxisLoc(1), L.Meta.AxisLabelLoc(2), 2, L.Axis(2).Label, Gr)
-                            ChartHelpers.DrawTitleItemGDI(L.Meta.AxisLoc(0), L.Meta.AxisLoc(1), L.Meta.AxisLoc(0), L.Meta.AxisLoc(1), L.Meta.AxisLabelLoc(3), 3, L.Axis(3).Label, Gr)
-                            ChartHelpers.DrawTitleItemOnBoundingAxisGDI(L.Meta.AxisLabelLoc(0), L.Meta.AxisLoc(2), L.Meta.AxisLoc(3), 0, L.Axis(0).Label, Gr)
-                            ChartHelpers.DrawTitleItemOnBoundingAxisGDI(L.Meta.AxisLabelLoc(1), L.Meta.AxisLoc(2), L.Meta.AxisLoc(3), 1, L.Axis(1).Label, Gr)
+                            ChartHelpers.PlaceTitle(L.Meta.AxisLoc(0), L.Meta.AxisLoc(1), L.Meta.AxisLoc(0), L.Meta.AxisLoc(1), L.Meta.AxisLabelLoc(2), 2, L.Axis(2).Label, Gr)
+                            ChartHelpers.PlaceTitle(L.Meta.AxisLoc(0), L.Meta.AxisLoc(1), L.Meta.AxisLoc(0), L.Meta.AxisLoc(1), L.Meta.AxisLabelLoc(3), 3, L.Axis(3).Label, Gr)
+                            ChartHelpers.DrawTitle(L.Meta.AxisLabelLoc(0), L.Meta.AxisLoc(2), L.Meta.AxisLoc(3), 0, L.Axis(0).Label, Gr)
+                            ChartHelpers.DrawTitle(L.Meta.AxisLabelLoc(1), L.Meta.AxisLoc(2), L.Meta.AxisLoc(3), 1, L.Axis(1).Label, Gr)
                         Case 25
                             For i = 1 To L.Labs.NumComments
                                 LineRenderer.DrawValueLabel(False, L.Labs.Comments(i), L.Axis(0), L.Axis(3), L.Meta, Gr)

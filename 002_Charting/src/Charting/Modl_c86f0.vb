@@ -25,7 +25,7 @@ Partial Public Structure BarChartStructure
 			Me.OtherValue = StringTable2.GetText(5584)
 			Me.OtherLabel = StringTable2.GetText(404010)
 			' Axis indices 0 to 3 are used below.
-			ChartHelpers.InitializeArrays(3, Me.Axis)
+			ChartHelpers.InitializeAxes(3, Me.Axis)
 
 			' Each grid-line array has two entries. Index 1 is set up as a horizontal line and
 			' index 0 as a vertical line.
@@ -83,8 +83,8 @@ Partial Public Structure BarChartStructure
 			PD.ShowInteriorFill = 1
 			' The connect lines get their style here but stay hidden until the flags below are
 			' turned on.
-			LineRenderer.SetLineDefaults(_LineDirection.Vertical, Color.Black, BarS.ConnectBetweenMeans)
-			LineRenderer.SetLineDefaults(_LineDirection.Vertical, Color.Black, BarS.ConnectWithinMeans)
+			LineRenderer.InitializeLine(_LineDirection.Vertical, Color.Black, BarS.ConnectBetweenMeans)
+			LineRenderer.InitializeLine(_LineDirection.Vertical, Color.Black, BarS.ConnectWithinMeans)
 			BarS.ShowConnectBetweenMeans = 0
 			BarS.ShowConnectWithinMeans = 0
 			' NumSyms sizes the legend group arrays further down, so it must be assigned before
@@ -468,9 +468,9 @@ Partial Public Structure BarChartStructure
 
 			End Select
 
-      LineRenderer.SetLineDefaults(_LineDirection.Vertical, Color.Black, sBarStruc.Border)
+      LineRenderer.InitializeLine(_LineDirection.Vertical, Color.Black, sBarStruc.Border)
 
-			LineRenderer.SetLineDefaults(_LineDirection.Vertical, Color.Blue, sBarStruc.Line)
+			LineRenderer.InitializeLine(_LineDirection.Vertical, Color.Blue, sBarStruc.Line)
 
 			' Dot kinds with a single factor use one base fill and symbol format for all groups.
 			' With more factors, or with bar kinds, each group gets its own format.

@@ -376,8 +376,8 @@ Friend Module ParetoChartRenderer
                 ' bars is trimmed to the bars in use. SetBarValues reads indices 1 to PD.N, which
                 ' equals barCount.
                 ReDim Preserve bars(barCount)
-                ChartAxisHelpers.SyncAxisVisibility(chart.Axis(chart.Meta.LoGrp).Line.Active, chart.Axis(chart.Meta.LoGrp).Ref.Active, chart.Meta.ShowAxis(chart.Meta.LoNum), chart.Meta.ShowAxis(chart.Meta.HiNum))
-                ChartAxisHelpers.SyncAxisVisibility(chart.Axis(chart.Meta.LoNum).Line.Active, chart.Axis(chart.Meta.LoNum).Ref.Active, chart.Meta.ShowAxis(chart.Meta.LoGrp), chart.Meta.ShowAxis(chart.Meta.HiGrp))
+                ChartAxisHelpers.DoubleLineAxisAdj(chart.Axis(chart.Meta.LoGrp).Line.Active, chart.Axis(chart.Meta.LoGrp).Ref.Active, chart.Meta.ShowAxis(chart.Meta.LoNum), chart.Meta.ShowAxis(chart.Meta.HiNum))
+                ChartAxisHelpers.DoubleLineAxisAdj(chart.Axis(chart.Meta.LoNum).Line.Active, chart.Axis(chart.Meta.LoNum).Ref.Active, chart.Meta.ShowAxis(chart.Meta.LoGrp), chart.Meta.ShowAxis(chart.Meta.HiGrp))
 
                 chart.PD.LogScale(xIndex) = chart.Axis(chart.Meta.HiGrp).Scale
                 chart.PD.LogScale(yIndex) = chart.Axis(chart.Meta.LoNum).Scale
@@ -416,16 +416,16 @@ Friend Module ParetoChartRenderer
                 chart.Meta.Min(yIndex) = chart.Axis(chart.Meta.LoNum).Ref.Minimum
 
                 labelText = ""
-                LineRenderer.SetupAxis(chart.Axis(chart.Meta.LoNum), canvas, 0.0#)
+                LineRenderer.FindAxisOrigin(chart.Axis(chart.Meta.LoNum), canvas, 0.0#)
                 Select Case chart.AxisScale
                     Case _ParetoScale.Individual
                         secondaryMax = chart.Axis(chart.Meta.HiNum).Ref.Maximum
                     Case _ParetoScale.Cumulative
                         secondaryMax = numMax
                 End Select
-                LineRenderer.SetupAxis(chart.Axis(chart.Meta.HiNum), canvas, secondaryMax)
-                LineRenderer.SetupAxis(chart.Axis(chart.Meta.LoGrp), canvas, 0.0#)
-                LineRenderer.SetupAxis(chart.Axis(chart.Meta.HiGrp), canvas, 0.0#)
+                LineRenderer.FindAxisOrigin(chart.Axis(chart.Meta.HiNum), canvas, secondaryMax)
+                LineRenderer.FindAxisOrigin(chart.Axis(chart.Meta.LoGrp), canvas, 0.0#)
+                LineRenderer.FindAxisOrigin(chart.Axis(chart.Meta.HiGrp), canvas, 0.0#)
                 AxisRangeCalculator.InitExtraLines(chart.NumExtraLines, chart.ExtraLines, chart.ExtraLineAddEnds, chart.GridLine1(0), chart.GridLine2(0), chart.GridLine1(1), chart.GridLine2(1))
                 For k = 1 To legendGroups
                     chart.Legend.GLab(k).ShowGroup = True
@@ -445,17 +445,17 @@ Friend Module ParetoChartRenderer
                 BarChartRenderer.LayoutBarChart(chart, canvas)
 
                 If chart.PD.ShowBackgroundFill <> 0 Then
-                    LineRenderer.FillArea(chart.PD.BackgroundTransparency, chart.PD.BackgroundFill, 0, chart.Meta.RightEdge, 0, chart.Meta.Bottom, canvas)
+                    LineRenderer.FillLegendArea(chart.PD.BackgroundTransparency, chart.PD.BackgroundFill, 0, chart.Meta.RightEdge, 0, chart.Meta.Bottom, canvas)
                 End If
                 If chart.PD.ShowBackgroundFrame <> 0 Then
-                    LineRenderer.DrawFrame(chart.PD.BackgroundFrame, 0, chart.Meta.RightEdge, 0, chart.Meta.Bottom, canvas)
+                    LineRenderer.DrawLegendFrame(chart.PD.BackgroundFrame, 0, chart.Meta.RightEdge, 0, chart.Meta.Bottom, canvas)
                 End If
                 interiorLeft = chart.Meta.AxisLoc(loVertIdx) - chart.Meta.iExtend(loVertIdx)
                 interiorRight = chart.Meta.AxisLoc(hiVertIdx) + chart.Meta.iExtend(hiVertIdx)
                 interiorTop = chart.Meta.AxisLoc(hiHortIdx) - chart.Meta.iExtend(hiHortIdx)
                 interiorBottom = chart.Meta.AxisLoc(loHortIdx) + chart.Meta.iExtend(loHortIdx)
                 If chart.PD.ShowInteriorFill <> 0 Then
-                    LineRenderer.FillArea(chart.PD.InteriorTransparency, chart.PD.InteriorFill, interiorLeft, interiorRight, interiorTop, interiorBottom, canvas)
+                    LineRenderer.FillLegendArea(chart.PD.InteriorTransparency, chart.PD.InteriorFill, interiorLeft, interiorRight, interiorTop, interiorBottom, canvas)
                 End If
 
                 ' Each axis pair shares one data-to-pixel mapping, between the two opposite axis
@@ -486,7 +486,7 @@ Friend Module ParetoChartRenderer
                 SetBarValues(chart, bars)
 
                 ReDim drawOrder(0)
-                AxisRangeCalculator.BuildDrawOrder(0, orderCount, drawOrder)
+                AxisRangeCalculator.GetPaintOrder(0, orderCount, drawOrder)
                 'Skip extension line check if there are no extension lines
                 If chart.NumExtensionLines > 0 Then
                     If chart.Meta.Rotated Then
@@ -554,8 +554,8 @@ Friend Module ParetoChartRenderer
                             If chart.Axis(chart.Meta.LoHort).Line.Active = 1 Then LineRenderer.DrawAxisPart(4, chart.Axis(chart.Meta.LoHort), chart.Meta, canvas)
 
                         Case 5 'Reference Lines
-                            If chart.Axis(chart.Meta.HiHort).Ref.Active <> 0 Then AxisGeometry.DrawReferenceLines(chart.Axis(chart.Meta.HiHort), canvas)
-                            If chart.Axis(chart.Meta.LoHort).Ref.Active <> 0 Then AxisGeometry.DrawReferenceLines(chart.Axis(chart.Meta.LoHort), canvas)
+                            If chart.Axis(chart.Meta.HiHort).Ref.Active <> 0 Then AxisGeometry.DrawTickLabels(chart.Axis(chart.Meta.HiHort), canvas)
+                            If chart.Axis(chart.Meta.LoHort).Ref.Active <> 0 Then AxisGeometry.DrawTickLabels(chart.Axis(chart.Meta.LoHort), canvas)
 
                         Case 6 'Ticks
                             showTicks = False
@@ -572,8 +572,8 @@ Friend Module ParetoChartRenderer
                             If chart.Axis(chart.Meta.HiVert).Line.Active = 1 Then LineRenderer.DrawAxisPart(7, chart.Axis(chart.Meta.HiVert), chart.Meta, canvas)
 
                         Case 8 'Vertical Axis Ref Lines
-                            If chart.Axis(chart.Meta.LoVert).Ref.Active <> 0 Then AxisGeometry.DrawReferenceLines(chart.Axis(chart.Meta.LoVert), canvas)
-                            If chart.Axis(chart.Meta.HiVert).Ref.Active <> 0 Then AxisGeometry.DrawReferenceLines(chart.Axis(chart.Meta.HiVert), canvas)
+                            If chart.Axis(chart.Meta.LoVert).Ref.Active <> 0 Then AxisGeometry.DrawTickLabels(chart.Axis(chart.Meta.LoVert), canvas)
+                            If chart.Axis(chart.Meta.HiVert).Ref.Active <> 0 Then AxisGeometry.DrawTickLabels(chart.Axis(chart.Meta.HiVert), canvas)
 
                         Case 9 'Vertical Axis ticks
                             showTicksV = False
@@ -650,8 +650,8 @@ Friend Module ParetoChartRenderer
         If chart.Legend.ShowLegend = 0 Then Exit Sub
         legendRight = chart.Legend.Left + chart.Legend.Width
         legendBottom = chart.Legend.Top + chart.Legend.Height
-        If chart.Legend.ShowFill <> 0 Then LineRenderer.FillArea(chart.Legend.Transparency, chart.Legend.Fill, legendLeft, legendRight, chart.Legend.Top, legendBottom, canvas)
-        If chart.Legend.ShowFrame <> 0 Then LineRenderer.DrawFrame(chart.Legend.Frame, legendLeft, legendRight, chart.Legend.Top, legendBottom, canvas)
+        If chart.Legend.ShowFill <> 0 Then LineRenderer.FillLegendArea(chart.Legend.Transparency, chart.Legend.Fill, legendLeft, legendRight, chart.Legend.Top, legendBottom, canvas)
+        If chart.Legend.ShowFrame <> 0 Then LineRenderer.DrawLegendFrame(chart.Legend.Frame, legendLeft, legendRight, chart.Legend.Top, legendBottom, canvas)
         LegendLayout.LayoutLegendSections(3, chart.Legend, canvas)
         DrawLegendEntries(3, chart, canvas)
 
@@ -1099,8 +1099,8 @@ Friend Module ParetoChartRenderer
         bar.ShowSymbol = 1
         bar.ShowLine = 1
         bar.Stack = 0
-        LineRenderer.InitLine(_LineDirection.Vertical, Color.Black, bar.Border)
-        LineRenderer.InitLine(_LineDirection.Vertical, Color.Blue, bar.Line)
+        LineRenderer.InitializeLine(_LineDirection.Vertical, Color.Black, bar.Border)
+        LineRenderer.InitializeLine(_LineDirection.Vertical, Color.Blue, bar.Line)
         If item = 1 Then
             bar.FillGroups.Initialize(_ObjectNumType.Group, _ObjectFormatSource.Multiple, Color.Yellow, 0)
         Else

@@ -209,7 +209,7 @@ Partial Module RosePlotRenderer
                 ChartAxisHelpers.LayoutAxisLabelsAtZero(plot.Axis(1), emptyText, canvas)
                 ChartAxisHelpers.LayoutAxisLabelsAtZero(plot.Axis(3), emptyText, canvas)
                 ChartAxisHelpers.LayoutAxisLabelsAtZero(plot.Axis(2), emptyText, canvas)
-                AxisRangeCalculator.PrepareExtraLines(plot.NumExtraLines, plot.ExtraLines, plot.ExtraLineAddEnds, plot.GridLine1(0), plot.GridLine2(0), plot.GridLine1(1), plot.GridLine2(1))
+                AxisRangeCalculator.InitExtraLines(plot.NumExtraLines, plot.ExtraLines, plot.ExtraLineAddEnds, plot.GridLine1(0), plot.GridLine2(0), plot.GridLine1(1), plot.GridLine2(1))
                 LegendLayout.InitLegend(plot.PlotData.NumGroups, plot.Legend)
                 LegendLayout.LayoutLegendSections(1, plot.Legend, canvas)
                 LegendLayout.BuildRoseLegendEntries(1, plot, canvas)
@@ -223,17 +223,17 @@ Partial Module RosePlotRenderer
                 End If
                 AxisGeometry.ComputeRoseLayout(plot, canvas)
                 If plot.PlotData.ShowBackgroundFill <> 0 Then
-                    LineRenderer.FillRectangle(plot.PlotData.BackgroundTransparency, plot.PlotData.BackgroundFill, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, canvas)
+                    LineRenderer.FillLegendArea(plot.PlotData.BackgroundTransparency, plot.PlotData.BackgroundFill, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, canvas)
                 End If
                 If plot.PlotData.ShowBackgroundFrame <> 0 Then
-                    LineRenderer.DrawFrame(plot.PlotData.BackgroundFrame.Group(0).Transparency, plot.PlotData.BackgroundFrame, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, canvas)
+                    LineRenderer.DrawLegendFrame(plot.PlotData.BackgroundFrame.Group(0).Transparency, plot.PlotData.BackgroundFrame, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, canvas)
                 End If
                 interiorLeft = plot.Meta.AxisLoc(0) - plot.Meta.iExtend(0)
                 interiorRight = plot.Meta.AxisLoc(1) + plot.Meta.iExtend(1)
                 interiorTop = plot.Meta.AxisLoc(2) - plot.Meta.iExtend(3)
                 interiorBottom = plot.Meta.AxisLoc(3) + plot.Meta.iExtend(2)
                 If plot.PlotData.ShowInteriorFill <> 0 Then
-                    LineRenderer.FillRectangle(plot.PlotData.InteriorTransparency, plot.PlotData.InteriorFill, interiorLeft, interiorRight, interiorTop, interiorBottom, canvas)
+                    LineRenderer.FillLegendArea(plot.PlotData.InteriorTransparency, plot.PlotData.InteriorFill, interiorLeft, interiorRight, interiorTop, interiorBottom, canvas)
                 End If
                 ' The Y range maps Min to AxisLoc(3) and Max to AxisLoc(2), so larger values sit
                 ' higher. Both axes on each side share one slope and intercept, and every pixel
@@ -251,10 +251,10 @@ Partial Module RosePlotRenderer
                 If worker.CancellationPending Then
                     Exit Sub
                 End If
-                LineRenderer.DrawAxis(-1, plot.Axis(0), plot.Meta, canvas)
-                LineRenderer.DrawAxis(-1, plot.Axis(1), plot.Meta, canvas)
-                LineRenderer.DrawAxis(-1, plot.Axis(2), plot.Meta, canvas)
-                LineRenderer.DrawAxis(-1, plot.Axis(3), plot.Meta, canvas)
+                LineRenderer.DrawAxisPart(-1, plot.Axis(0), plot.Meta, canvas)
+                LineRenderer.DrawAxisPart(-1, plot.Axis(1), plot.Meta, canvas)
+                LineRenderer.DrawAxisPart(-1, plot.Axis(2), plot.Meta, canvas)
+                LineRenderer.DrawAxisPart(-1, plot.Axis(3), plot.Meta, canvas)
                 ' plot.Order holds the user's layer order. It is passed through the table from
                 ' BuildDrawOrder to get the layer number. Later layers paint over earlier ones.
                 BuildDrawOrder(orderCount, order)
@@ -2244,7 +2244,7 @@ Partial Module RosePlotRenderer
         ' every label. When all values are equal there is no range, and 0 decimals is used.
         If plot.MagnitudeLabelFormat.DecimalsAuto Then
             If maxValue > minValue Then
-                LineRenderer.ComputeAutoDecimals(minValue, maxValue, plot.MagnitudeLabelFormat)
+                LineRenderer.SetAutoDecimals(minValue, maxValue, plot.MagnitudeLabelFormat)
             Else
                 plot.MagnitudeLabelFormat.NumDecimals = 0
             End If
@@ -2333,7 +2333,7 @@ Partial Module RosePlotRenderer
             Case Else
                 If plot.ReferenceCircleLabelFormat.DecimalsAuto Then
                     If maxValue > minValue Then
-                        LineRenderer.ComputeAutoDecimals(minValue, maxValue, plot.ReferenceCircleLabelFormat)
+                        LineRenderer.SetAutoDecimals(minValue, maxValue, plot.ReferenceCircleLabelFormat)
                     Else
                         plot.ReferenceCircleLabelFormat.NumDecimals = 0
                     End If

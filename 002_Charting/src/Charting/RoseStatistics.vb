@@ -1204,8 +1204,8 @@ Partial Module RoseStatistics
                 With Legend
                     ChartAxisHelpers.FixAxis(.Axis(3).PositionLabel, .Axis(2).Label.Text, .Axis(3).Label.Text)
                     ChartAxisHelpers.FixAxis(.Axis(0).PositionLabel, .Axis(1).Label.Text, .Axis(0).Label.Text)
-                    ChartAxisHelpers.ColorGridLines(.Axis(3).Line.Active, .Axis(3).Ref.Active, .Meta.ShowAxis(3), .Meta.ShowAxis(2))
-                    ChartAxisHelpers.ColorGridLines(.Axis(0).Line.Active, .Axis(0).Ref.Active, .Meta.ShowAxis(0), .Meta.ShowAxis(1))
+                    ChartAxisHelpers.DoubleLineAxisAdj(.Axis(3).Line.Active, .Axis(3).Ref.Active, .Meta.ShowAxis(3), .Meta.ShowAxis(2))
+                    ChartAxisHelpers.DoubleLineAxisAdj(.Axis(0).Line.Active, .Axis(0).Ref.Active, .Meta.ShowAxis(0), .Meta.ShowAxis(1))
                 End With
             Case 3
                 With Legend

@@ -37,7 +37,7 @@ Partial Public Structure RosePlotType
 
                 ' Axis must reach index 3, and each grid line array holds elements 0 and 1,
                 ' because those are the only indices filled below.
-                ChartHelpers.ResizeAxisArray(3, Axis)
+                ChartHelpers.InitializeAxes(3, Axis)
                 ReDim GridLine1(1)
                 ReDim GridLine2(1)
 

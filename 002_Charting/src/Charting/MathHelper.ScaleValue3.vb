@@ -1,0 +1,10 @@
+Namespace Charting
+    Partial Module MathHelper
+
+        ''' <summary>The largest of three values (the reach of an axis's major, minor and data tick marks).</summary>
+        Public Function ScaleValue(ByVal a As Double, ByVal b As Double, ByVal c As Double) As Double
+            Return ScaleValue(ScaleValue(a, b), c)
+        End Function
+
+    End Module
+End Namespace
