@@ -21,7 +21,7 @@ Partial Module AxisLayoutModule
             ReDim .LineData(.MaxDataIndex)
             ReDim .SPL.GroupName(1)
             .SPL.GroupName(1) = StringTable2.GetText(118774)
-            .SPL.Labels.Clear()
+            .SPL.Labels.SetDefaults()
             Dim lineIndex As Integer
             ' Reset runs on every line from 0 to MaxDataIndex, including lines the chosen data
             ' kind never fills, before any AddPoint call targets Groups(1).

@@ -37,7 +37,7 @@ If d.LineValLabs.Format.DecimalsAuto Then
 Else
     d.LineValLabs.Format.NumDecimals = d.LineValLabs.Format.NumCustomDecimals
 End If
-d.LineValLabs.Format.BuildFormatString()
+d.LineValLabs.Format.BuildFormatStrings()
 
 ' Reset before the loop so these end as the maximum over every label measured.
 d.LineValLabs.MaxTextWidth = 0
@@ -441,7 +441,7 @@ End Sub
                     ReDim Preserve m(r)
                     ReDim Preserve n(r)
 
-                    Dim s As ChartStructures.FillFormatStructure = LineRenderer.GetFillFormat(j, e.PlotLineShade)
+                    Dim s As ChartStructures.FillFormatStructure = LineRenderer.ResolveFormat(j, e.PlotLineShade)
 
                     LineRenderer.ClipPolygonToAxis(e.PlotLineShade.FillDirection, r, m, n, s, g, i)
 

@@ -61,7 +61,7 @@ Partial Module AxisLayoutModule
 
                     ' The fill is chosen by group index, so each group's band can be shaded
                     ' differently.
-                    FillFormat = LineRenderer.GetFillFormat(Group, LineType.PlotLineShade)
+                    FillFormat = LineRenderer.ResolveFormat(Group, LineType.PlotLineShade)
                     LineRenderer.DrawBand(nUpperPoints, nLowerPoints,
                                           XUpper, YUpper, XLower, YLower,
                                           FillFormat, AxisDefs, GObj)
@@ -178,7 +178,7 @@ Partial Module AxisLayoutModule
                         ReDim Preserve XLower(nLowerPoints)
                         ReDim Preserve YLower(nLowerPoints)
 
-                        FillFormat = LineRenderer.GetFillFormat(Group, LineType.PlotLineShade)
+                        FillFormat = LineRenderer.ResolveFormat(Group, LineType.PlotLineShade)
 
                         LineRenderer.DrawBand(nUpperPoints, nLowerPoints,
                                              XUpper, YUpper, XLower, YLower,

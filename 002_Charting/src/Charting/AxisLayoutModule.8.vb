@@ -44,7 +44,7 @@ Partial Module AxisLayoutModule
             LineValLabs.Active = _YesNo.Yes
 
             LineValLabs.RefType = 0
-            LineValLabs.Format.Initialize(0)
+            LineValLabs.Format.ResetDefaults(0)
 
             'Number of Custom Groups
             LineValLabs.NumRefVals = 0
@@ -153,12 +153,12 @@ Partial Module AxisLayoutModule
             ReDim GridLine2(1)
             ReDim GridLineStage(1)
 
-            Legend.Clear()
+            Legend.Initialize()
             Labs.Clear()
 
             InitializePicture(PD)
 
-            Meta.Clear()
+            Meta.Initialize()
 
             'Reference Values
             '   Custom Reference Type
@@ -605,7 +605,7 @@ Partial Module AxisLayoutModule
                     .SetCaption(1, "")
                     .ResetLayout(4)
                 End With
-                .Ref.Format.Initialize(YNumFormat)
+                .Ref.Format.ResetDefaults(YNumFormat)
                 .Ref.Characters = 8
                 ' Must stay in step with the ReDim below: NumRefs = 0 leaves exactly slot 0, which
                 ' is then zeroed and blanked.
@@ -651,7 +651,7 @@ Partial Module AxisLayoutModule
                 End With
                 ' The right axis reference uses XNumFormat, while the bottom axis above uses
                 ' YNumFormat.
-                .Ref.Format.Initialize(XNumFormat)
+                .Ref.Format.ResetDefaults(XNumFormat)
                 .Ref.Characters = 8
                 .Ref.NumRefs = 0
                 'Zero indicates 'No Holding Button' in dialog

@@ -29,10 +29,10 @@ Partial Friend Module AxisLayoutModule
             ' Each grid-line array holds two entries, 0 and 1. Only GridLineStage(0) is ever
             ' stored in the text.
             ReDim GridLine1(1), GridLine2(1), GridLineStage(1)
-            Legend.Init()
+            Legend.Initialize()
             Labs.Init()
             InitPlotData(PD)
-            Meta.Init()
+            Meta.Initialize()
 
             I += 1
             Version = CInt(ColorConversion.ToDouble2(s(I)))

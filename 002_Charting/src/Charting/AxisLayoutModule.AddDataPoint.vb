@@ -17,6 +17,12 @@ Partial Module AxisLayoutModule
         AddDataPoint(X, Y, Lower, Upper, XYOutofControl, False, False, PointArray, RunsValue, "", DataLabel)
     End Sub
 
+    ''' <summary>Adds a reading (X, Y) with no limits that may be out of control, with its runs count, the label shown for it and its point label.</summary>
+    Friend Sub AddDataPoint(ByVal X As Double, ByVal Y As Double, ByVal XYOutofControl As Boolean, ByRef PointArray As QCPlotPointArrayType,
+                            ByVal RunsValue As Integer, ByVal DataLabel As String, ByVal DataPointLabel As String)
+        AddDataPoint(X, Y, -1.7E+308, -1.7E+308, XYOutofControl, False, False, PointArray, RunsValue, "", DataLabel, DataPointLabel)
+    End Sub
+
     ''' <summary>Adds the lower and upper cumulative sums of a CUSUM chart at X, each with its out-of-control flag, and the label shown for it.</summary>
     Friend Sub AddCusumPoint(ByVal X As Double, ByVal Lower As Double, ByVal Upper As Double, ByVal LowerOutofControl As Boolean, ByVal UpperOutofControl As Boolean,
                              ByRef PointArray As QCPlotPointArrayType, ByVal DataLabel As String)

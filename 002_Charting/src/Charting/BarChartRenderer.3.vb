@@ -13,7 +13,7 @@ Partial Module BarChartRenderer
         'VERTICAL Y IS PERCENTAGE.
 
 
-        boxPlot.SPL.Labels.Reset()
+        boxPlot.SPL.Labels.SetDefaults()
 
         Dim yRange As Double
         Dim groupIndex As Integer

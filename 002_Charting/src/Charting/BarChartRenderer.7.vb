@@ -143,10 +143,10 @@ Partial Friend Module BarChartRenderer
                 ReDim GridLine1(1)
                 ReDim GridLine2(1)
                 ' These parts are reset so that nothing from earlier settings survives in them.
-                Call Legend.Reset()
+                Call Legend.Initialize()
                 Call Labs.Reset()
-                Call PD.Reset()
-                Call Meta.Reset()
+                Call PD.Initialize()
+                Call Meta.Initialize()
 
                 'Version
                 I = I + 1

@@ -23,10 +23,10 @@ Partial Module BoxPlotModule
             ReDim GridLine1(1)
             ReDim GridLine2(1) 'reinitialize because change on number of lines
 
-            Legend.setdefault()
-            Labs.setdefault()
-            PlotData.setdefault()
-            Meta.setdefault()
+            Legend.Initialize()
+            Labs.SetDefaults()
+            PlotData.Initialize()
+            Meta.Initialize()
 
             DendroLimits.Version = 0
             DendroLimits.NumRows = 20

@@ -44,10 +44,10 @@ Partial Module BoxPlotModule
             ReDim GridLine2(1)
             ReDim Box.Side(1)
 
-            Legend.Init()
+            Legend.Initialize()
             Labs.Init()
-            PD.Init()
-            Meta.Init()
+            PD.Initialize()
+            Meta.Initialize()
 
             Ex.Version = 0
             Ex.Custom = 0
@@ -252,10 +252,10 @@ Partial Module BoxPlotModule
             DataLabel.ResetLayout(14)
 
 
-            Labs.Title1(2).InitCaption(1, StringTable2.GetText(531651))
+            Labs.Title1(2).SetCaption(1, StringTable2.GetText(531651))
             Labs.Title1(2).ResetLayout(2)
 
-            Labs.Title2(2).InitCaption(1, StringTable2.GetText(355407))
+            Labs.Title2(2).SetCaption(1, StringTable2.GetText(355407))
             Labs.Title2(2).ResetLayout(2)
 
 
@@ -272,7 +272,7 @@ Partial Module BoxPlotModule
             For i = 0 To LegendBP.NumLab
                 With LegendBP.Lab(i)
                     .TxT.InitText(1, StringTable2.GetText(532428) & i.ToString)
-                    .Title.InitName(1, StringTable2.GetText(95529))
+                    .Title.SetText(1, StringTable2.GetText(95529))
                     .TxT.ResetLayout(2)
                     .Title.ResetLayout(2)
                     .SymbolSize = 100
@@ -325,10 +325,10 @@ Partial Module BoxPlotModule
             ' For one factor this keeps the form-dependent caption chosen above. For two factors
             ' it is replaced by a fixed caption.
             s = StorageHelper.GetNumFactorsValue(NumFactors, s, StringTable2.GetText(531665))
-            Legend.Label.InitName(1, s)
+            Legend.Label.SetText(1, s)
             Legend.Label.ResetLayout(5)
 
-            Legend.Label2.InitName(0, StringTable2.GetText(28741))
+            Legend.Label2.SetText(0, StringTable2.GetText(28741))
             Legend.Label2.ResetLayout(5)
 
             Legend.ShiftH = 0
@@ -541,19 +541,19 @@ Partial Module BoxPlotModule
                 End If
             End If
             ' Axis 1 gets the same caption as axis 0, but with its active flag set to 0.
-            Axis(0).Label.InitCaption(1, t)
+            Axis(0).Label.SetCaption(1, t)
             Axis(0).Label.ResetLayout(8)
             Axis(0).Label.ResetLayout(6)
 
-            Axis(1).Label.InitCaption(0, t)
+            Axis(1).Label.SetCaption(0, t)
             Axis(1).Label.ResetLayout(8)
             Axis(1).Label.ResetLayout(7)
 
-            Axis(2).Label.InitCaption(0, StringTable2.GetText(531658))
+            Axis(2).Label.SetCaption(0, StringTable2.GetText(531658))
             Axis(2).Label.ResetLayout(7)
             Axis(2).Label.ResetLayout(8)
 
-            Axis(3).Label.InitCaption(1, StringTable2.GetText(531658))
+            Axis(3).Label.SetCaption(1, StringTable2.GetText(531658))
             Axis(3).Label.ResetLayout(6)
             Axis(3).Label.ResetLayout(8)
 
@@ -582,7 +582,7 @@ Partial Module BoxPlotModule
                 .Label.InitRefLabel(1, "")
                 .Label.ResetLayout(3)
                 .Label.ResetLayout(4)
-                .Format.Initialize(0)
+                .Format.ResetDefaults(0)
 
                 .Characters = 8
 
@@ -627,7 +627,7 @@ Partial Module BoxPlotModule
                 .Label.InitRefLabel(1, "")
                 .Label.ResetLayout(4)
                 .Label.ResetLayout(3)
-                .Format.Initialize(0)
+                .Format.ResetDefaults(0)
 
                 .Characters = 8
 

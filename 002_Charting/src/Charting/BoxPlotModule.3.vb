@@ -7,7 +7,7 @@ Partial Module BoxPlotModule
 
         Dim i, n As Integer
 
-        e.SPL.Labels.Clear()
+        e.SPL.Labels.SetDefaults()
 
         Dim YMin As Double = 3.0#
         Dim YMax As Double = 118.0#

@@ -277,8 +277,8 @@ Partial Module BoxPlotModule
             With legend.GLab(groupIndex)
                 columnIndex = 0
                 If (.Show <> 0) And (legend.ShowGroups = 1) And (groupIndex <= groupCount) Then
-                    primaryFormat = LineRenderer.GetFillFormat(groupIndex, primaryFills)
-                    secondaryFormat = LineRenderer.GetFillFormat(groupIndex, secondaryFills)
+                    primaryFormat = LineRenderer.ResolveFormat(groupIndex, primaryFills)
+                    secondaryFormat = LineRenderer.ResolveFormat(groupIndex, secondaryFills)
                     ' The second symbol is cloned before the fills are set. Both share the gray
                     ' base and then take the primary and secondary fills.
                     symbol.Initialize(-3, System.Drawing.Color.LightGray)

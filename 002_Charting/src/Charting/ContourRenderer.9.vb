@@ -42,10 +42,10 @@ Partial Module ContourRenderer
             ReDim GridLine1(1)
             ReDim GridLine2(1)
 
-            Legend.Clear()
+            Legend.Initialize()
             Labs.Clear()
             Dim TPD As Object = PlotData.Clear()
-            Meta.Clear()
+            Meta.Initialize()
             iField = iField + 1
             Version = CInt(ColorConversion.ToDouble2(TString(iField)))
             iField = iField + 1

@@ -312,7 +312,7 @@ Friend Sub RenderContour( _
           Else
             e.GradientLegend.LabelFormat.NumDecimals = e.GradientLegend.LabelFormat.NumCustomDecimals
           End If
-          e.GradientLegend.LabelFormat.BuildFormatString()
+          e.GradientLegend.LabelFormat.BuildFormatStrings()
 
           For i = 1 To NumMXCoarse
 
@@ -340,7 +340,7 @@ Friend Sub RenderContour( _
       Else
         e.LegendValueFormat.NumDecimals = e.LegendValueFormat.NumCustomDecimals
       End If
-      e.LegendValueFormat.BuildFormatString()
+      e.LegendValueFormat.BuildFormatStrings()
 
       For i = 1 To e.PlotData.NumGroups
 

@@ -73,7 +73,7 @@ Partial Friend Module KMPlotHelpers
             End With
             With YRefValsLabs
                 .Active = _YesNo.Yes
-                .Format.Initialize(XNumFormat)
+                .Format.ResetDefaults(XNumFormat)
                 .NumRefVals = 100
                 ' NumRefVals = 100 gives 101 slots, indexes 0 to 100. The loop clears every one of
                 ' them, including index 0.
@@ -91,7 +91,7 @@ Partial Friend Module KMPlotHelpers
             End With
             With XRefValsLabs
                 .Active = _YesNo.Yes
-                .Format.Initialize(YNumFormat)
+                .Format.ResetDefaults(YNumFormat)
                 .NumRefVals = 100
                 ReDim .RefVals(.NumRefVals)
                 For G As Integer = 0 To .NumRefVals
@@ -133,12 +133,12 @@ Partial Friend Module KMPlotHelpers
             ReDim GridLine1(1), GridLine2(1)
 
             'Text
-            Legend.Reset()
+            Legend.Initialize()
             Labs.Reset()
 
             'Non-data vectors
             KMPlotHelpers.ResetPlotDimensions(PD)
-            Meta.Reset()
+            Meta.Initialize()
 
             If Has1Group = True Then Ex.NumGroups = 1 Else Ex.NumGroups = 2
 
@@ -395,7 +395,7 @@ Partial Friend Module KMPlotHelpers
                 .MinHold = "" : .MaxHold = "" : .MaxLineStr = "" : .MaxRefPtStr = "" : .MinLineStr = "" : .MinRefPtStr = ""
                 .Label.SetLabel(1, "")
                 .Label.ResetLayout(4)
-                .Format.Initialize(YNumFormat)
+                .Format.ResetDefaults(YNumFormat)
                 .Characters = 8
                 .NumRefs = 0
                 ReDim .RefValue(.NumRefs)
@@ -427,7 +427,7 @@ Partial Friend Module KMPlotHelpers
                 .MinHold = "" : .MaxHold = "" : .MaxLineStr = "" : .MaxRefPtStr = "" : .MinLineStr = "" : .MinRefPtStr = ""
                 .Label.SetLabel(1, "")
                 .Label.ResetLayout(12)
-                .Format.Initialize(XNumFormat)
+                .Format.ResetDefaults(XNumFormat)
                 .Characters = 8
                 .NumRefs = 0
                 ReDim .RefValue(.NumRefs)

@@ -45,10 +45,10 @@ Partial Module KMPlotHelpers
                 ReDim GridLine2(1)
 
                 With Me
-                    .Legend.Clear()
+                    .Legend.Initialize()
                     .Labs.Clear()
                     ClearPlotData(.PD)
-                    .Meta.Clear()
+                    .Meta.Initialize()
 
                     I += 1
                     ' CInt rounds halves to the nearest even number and throws OverflowException

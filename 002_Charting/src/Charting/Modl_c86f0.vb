@@ -33,7 +33,7 @@ Partial Public Structure BarChartStructure
 			ReDim Me.GridLine2(1)
 
 
-      Legend.Reset()
+      Legend.Initialize()
 			Labs.Reset()
 			PD.Reset()
 			Meta.Reset()
@@ -97,8 +97,8 @@ Partial Public Structure BarChartStructure
 			PD.Margin(0) = 12
 			PD.Margin(1) = 30
 
-			DataLabelFormat.Initialize(0)
-			DataLabelFormatPct.Initialize(2)
+			DataLabelFormat.ResetDefaults(0)
+			DataLabelFormatPct.ResetDefaults(2)
 			DataLabelPosition = 0
 
 			DataLabel.InitializeText(0, "")
@@ -355,7 +355,7 @@ Partial Public Structure BarChartStructure
           .Ref.Label.SetFontPtr(3)
           .Ref.Label.SetFontPtr(4)
 
-          .Ref.Format.Initialize(0)
+          .Ref.Format.ResetDefaults(0)
           .Ref.Characters = 8
           .Ref.NumRefs = 0
           ' With NumRefs = 0, each array holds one placeholder entry, at index 0.
@@ -401,7 +401,7 @@ Partial Public Structure BarChartStructure
           .Ref.Label.SetFontPtr(4)
           .Ref.Label.SetFontPtr(3)
 
-          .Ref.Format.Initialize(0)
+          .Ref.Format.ResetDefaults(0)
           .Ref.Characters = 8
           .Ref.NumRefs = 0
           ReDim .Ref.RefValue(.Ref.NumRefs)

@@ -919,7 +919,7 @@ Friend Module ParetoChartRenderer
                     Else
                         chart.DataLabelFormat.NumDecimals = chart.DataLabelFormat.NumCustomDecimals
                     End If
-                    chart.DataLabelFormat.BuildFormatString()
+                    chart.DataLabelFormat.BuildFormatStrings()
                     chart.DataLabel.Text = Format(labelValue, chart.DataLabelFormat.OutNumberFormatString)
                     Select Case chart.AxisScale
                         Case _ParetoScale.Individual
@@ -982,7 +982,7 @@ Friend Module ParetoChartRenderer
                         Else
                             chart.DataLabelFormatPct.NumDecimals = chart.DataLabelFormatPct.NumCustomDecimals
                         End If
-                        chart.DataLabelFormatPct.BuildFormatString()
+                        chart.DataLabelFormatPct.BuildFormatStrings()
                         chart.DataLabelPct.Text = Format(pctValue, chart.DataLabelFormatPct.OutNumberFormatString)
                         LineRenderer.DrawBarLabel(chart.Formtype, pctTop, chart.BarS.YMin, pctBase, chart.Meta.Rotated, chart.DataLabelPct, _LabelPosition.Outside, center, chart.Axis(chart.Meta.LoVert), chart.Axis(chart.Meta.LoHort), canvas)
                     End If

@@ -2251,7 +2251,7 @@ Partial Module RosePlotRenderer
         Else
             plot.MagnitudeLabelFormat.NumDecimals = plot.MagnitudeLabelFormat.NumCustomDecimals
         End If
-        plot.MagnitudeLabelFormat.BuildFormatString()
+        plot.MagnitudeLabelFormat.BuildFormatStrings()
         For magnitudeIndex = firstIndex To plot.NumMagnitudeCircles
             If plot.MagnitudeType = 1 Then
                 labelLine.Text = Format(scaleMax * magnitudeIndex / plot.NumMagnitudeCircles / 100.0F, plot.MagnitudeLabelFormat.OutNumberFormatString)
@@ -2340,7 +2340,7 @@ Partial Module RosePlotRenderer
                 Else
                     plot.ReferenceCircleLabelFormat.NumDecimals = plot.ReferenceCircleLabelFormat.NumCustomDecimals
                 End If
-                plot.ReferenceCircleLabelFormat.BuildFormatString()
+                plot.ReferenceCircleLabelFormat.BuildFormatStrings()
         End Select
         For tickIndex = 1 To plot.ReferenceCircleNumMajorTicks
             tickAngle = 360 * (tickIndex - 1) / plot.ReferenceCircleNumMajorTicks
