@@ -199,7 +199,7 @@ Partial Module AxisLayoutModule
             SetDefaults()
             ' The loop reads Order up to index NumOrder inclusive. With NumOrder = 3 it visits z =
             ' 0, 1, 2, 3.
-            For z As OrderType = 0 To NumOrder
+            For z As Integer = 0 To NumOrder
                 Dim Change As Boolean = False
                 Select Case Me.Order(z)
                     Case 11

@@ -21,7 +21,7 @@ Partial Friend Module AxisLayoutModule
                 ApplyDefaults()
                 Exit Sub
             End If
-            Call Init()
+            Call ApplyDefaults()
 
             Dim I As Integer = 0
 
@@ -31,7 +31,7 @@ Partial Friend Module AxisLayoutModule
             ReDim GridLine1(1), GridLine2(1), GridLineStage(1)
             Legend.Initialize()
             Labs.Init()
-            InitPlotData(PD)
+            PD.Initialize()
             Meta.Initialize()
 
             I += 1
@@ -88,7 +88,7 @@ Partial Friend Module AxisLayoutModule
                 I += 1
                 Order(J) = CInt(ColorConversion.ToDouble2(s(I)))
             Next
-            NullSubOrders()
+            SetSubOrder()
             I += 1
             ' The whole plot-data record sits in this one field and is split again on
             ' DataDelimiter. DataDelimiter must therefore differ from PlotDelimiter, or this field

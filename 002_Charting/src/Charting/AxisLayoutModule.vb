@@ -22,8 +22,8 @@ Partial Module AxisLayoutModule
         Dim rawLine As LineLabelKind, bandLine As LineLabelKind
         Dim commentIndex As Integer, commentNo As Integer, restoreIndex As Integer
         Dim plotData() As QCPlotLineDataType
-        Call plot.Initialize()
-        Call InitMeta(plot.Meta, plot.PD)
+        Call plot.SetDefaults()
+        Call plot.Meta.SetOrientation(plot.PD.Orientation)
         plot.PD.NumGroups = plotIn.SPL.NumGroups
         If FileHelpers.TextLength(plotIn.SPL.MetaFileName) Then
             Call FileHelpers.DeleteFile(plotIn.SPL.MetaFileName)

@@ -20,7 +20,7 @@ Partial Module BarChartRenderer
         ' Orientation is read before PD.Reset, so Meta gets the value PD held on entry.
         BarC.Meta.SetOrientation(BarC.PD.Orientation)
 
-        BarC.PD.Initialize()
+        BarC.PD.Reset()
 
         'Define index variables for Axis()
         Dim LeftIndex As Integer = 2

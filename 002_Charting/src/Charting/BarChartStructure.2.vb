@@ -35,10 +35,10 @@ Partial Module BarChartRenderer
             ' both start inactive.
             ReDim GridLine1(1)
             ReDim GridLine2(1)
-            Legend.FormDefaults()
+            Legend.Initialize()
             Labs.FormDefaults()
-            PD.FormDefaults()
-            Meta.FormDefaults()
+            PD.Initialize()
+            Meta.Initialize()
 
             ''Data table
             Ex.Version = 0

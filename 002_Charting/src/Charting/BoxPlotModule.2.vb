@@ -86,8 +86,8 @@ Namespace Charting
                 FileHelpers.Tiffname(d.SPL.MetaFileName)
             End If
             e.MFName = d.SPL.MetaFileName
-            e.Meta.SetParams(e.PD.Orientation)
-            e.PD.Page()
+            e.Meta.SetOrientation(e.PD.Orientation)
+            e.PD.Reset()
 
             topSide = 2
             bottomSide = 3
@@ -99,7 +99,7 @@ Namespace Charting
             ' (Hi). Landscape moves the group axes to the right (Hi) and left (Lo), and the
             ' numeric axes to the top (Hi) and bottom (Lo).
             Select Case e.PD.Orientation
-                Case PageOrientationType.Portrait
+                Case ReportPrinter.Orientation2.Portrait
                     e.Meta.HiGrp = 2
                     e.Meta.LoGrp = 3
                     e.Meta.LoNum = 0
@@ -111,7 +111,7 @@ Namespace Charting
                     e.Meta.HortDirection = 3
                     e.Meta.VertDirection = 5
                     e.Meta.Rotated = False
-                Case PageOrientationType.Landscape
+                Case ReportPrinter.Orientation2.Landscape
                     e.Meta.HiGrp = 1
                     e.Meta.LoGrp = 0
                     e.Meta.LoNum = 3

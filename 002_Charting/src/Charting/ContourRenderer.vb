@@ -65,7 +65,7 @@ Friend Sub RenderContour( _
 
 
   ' Define the meta file
-  MakeMeta(e.Meta, e.PlotData)
+  e.Meta.SetOrientation(e.PlotData.Orientation)
 
   ' Fix up metafile name
   If FileHelpers.TextLength(d.SPL.MetaFileName) <> 0 Then

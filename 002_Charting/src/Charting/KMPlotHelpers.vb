@@ -28,7 +28,7 @@ Partial Friend Module KMPlotHelpers
 
         ' Plot type settings are applied before the page size is set up.
         L.ApplyPlotTypeSettings()
-        InitPageSize(L.Meta, L.PD)
+        L.Meta.SetOrientation(L.PD.Orientation)
 
         'init to blank plot
         If FileHelpers.TextLength(p.SpInParms.MetaFileName) <> 0 Then

@@ -35,8 +35,8 @@ Partial Public Structure BarChartStructure
 
       Legend.Initialize()
 			Labs.Reset()
-			PD.Reset()
-			Meta.Reset()
+			PD.Initialize()
+			Meta.Initialize()
 			Ex.Version = 0
 			Ex.Custom = 0
 
