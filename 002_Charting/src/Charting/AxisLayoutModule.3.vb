@@ -262,7 +262,7 @@ Partial Module AxisLayoutModule
                 Case 2 'EXTRA LINES
                     LegendLayout.DrawVerticalLabels(entryKind, plot.NumLines, plot.Legend, plot.ExtraLines, plot.Line, gr)
                 Case 3 'SYMBOLS
-                    LegendLayout.DrawSymbolEntries(entryKind, plot.Legend, plot.ExtraSymbols, gr)
+                    LegendLayout.DrawExtraSymbolEntries(entryKind, plot.Legend, plot.ExtraSymbols, gr)
             End Select
         Next
     End Sub

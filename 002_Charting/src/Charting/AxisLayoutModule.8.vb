@@ -37,7 +37,7 @@ Partial Module AxisLayoutModule
 
             'Raw Data Symbols
 
-            LineRenderer.SetSymbol(RawDataSymbol, _SymbolShapes.FilledSquare, 35, Color.Black)
+            LineRenderer.InitializeSymbol(RawDataSymbol, _SymbolShapes.FilledSquare, 35, Color.Black)
 
             'Line Value Labels
 
@@ -156,7 +156,7 @@ Partial Module AxisLayoutModule
             Legend.Initialize()
             Labs.Clear()
 
-            InitializePicture(PD)
+            InitPlotData(PD)
 
             Meta.Initialize()
 

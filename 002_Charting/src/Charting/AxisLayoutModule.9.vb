@@ -31,7 +31,7 @@ Partial Friend Module AxisLayoutModule
             ReDim GridLine1(1), GridLine2(1), GridLineStage(1)
             Legend.Initialize()
             Labs.Init()
-            PD.Initialize()
+            InitPlotData(PD)
             Meta.Initialize()
 
             I += 1

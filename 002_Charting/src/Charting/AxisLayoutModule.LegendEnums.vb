@@ -57,5 +57,14 @@ Partial Module AxisLayoutModule
         Def = 0
     End Enum
 
+    ''' <summary>Where a QC point's data label stands around the point, as LineRenderer.DrawTickLabel places it.</summary>
+    Friend Enum LabelPosition
+        Center = 0
+        Top = 1
+        Bottom = 2
+        Right = 3
+        Left = 4
+    End Enum
+
 End Module
 End Namespace

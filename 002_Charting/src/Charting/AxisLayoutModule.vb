@@ -295,7 +295,7 @@ Partial Module AxisLayoutModule
                 ' Rescaling waits until the final axis ranges are known and happens only for
                 ' separate axes.
                 If separateAxes Then Call RescaleLineData(plot, plotData)
-                Call LineRenderer.ApplyAxisLabelFormats(plot.Axis, plotIn.SPL.Labels)
+                Call LineRenderer.InitAxisLabels(plot.Axis, plotIn.SPL.Labels)
                 plot.LineValLabs.Format.VarDataType = plotIn.SPL.Labels.YVarDataType
                 '11.WRITE AXIS LABELS AND TICK LABELS.
                 Call LineRenderer.FindAxisOrigin(plot.Axis(0), Grf, 0)

@@ -177,7 +177,7 @@ Namespace Charting
                             Else
                                 sym = LineRenderer.GetSymbolWithFill(count, SymGroups, BFG)
                             End If
-                            If d = 1 Then LegendLayout.chUpdateLabelPosition(j1, Legend.GLab(count).NewColumn, Legend)
+                            If d = 1 Then LegendLayout.StartNewColumn(j1, Legend.GLab(count).NewColumn, Legend)
 
                             If (.CustomTitle = 1) Then
                                 tempTitle = DirectCast(.Title.Clone, ChartStructures.TextLineStructure)

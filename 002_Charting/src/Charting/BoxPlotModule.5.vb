@@ -182,7 +182,7 @@ Partial Module BoxPlotModule
                 'Check to see if the line will be shown
                 If .Show <> 0 And LineActive <> 0 Then
                     If apass = 1 Then
-                        Call LegendLayout.NewColumn(icont, Legend.VLab(i).NewColumn, Legend)
+                        Call LegendLayout.StartNewColumn(icont, Legend.VLab(i).NewColumn, Legend)
                     End If
                     'Check on title
                     If .CustomTitle = 1 Then

@@ -24,7 +24,7 @@ Partial Module BoxPlotModule
                 End With
                 If (.Show <> 0) And (plot.ExtraSymbols.Ref(index).Active = 1) And (plot.ExtraSymbols.Ref(index).Valid = 1) Then
                     If pass = 1 Then
-                        LegendLayout.CheckNewColumn(columnIndex, plot.Legend.SLab(index).NewColumn, plot.Legend)
+                        LegendLayout.StartNewColumn(columnIndex, plot.Legend.SLab(index).NewColumn, plot.Legend)
                     End If
                     If .CustomTitle = 1 Then : titleLine = CType(.Title.Clone(), ChartStructures.TextLineStructure)
                     End If
@@ -288,7 +288,7 @@ Partial Module BoxPlotModule
                     secondSymbol.Fill = CType(secondaryFormat.Fill.Clone(), ChartStructures.FillStructure)
                     secondSymbol.FillTransparency = secondaryFormat.Transparency
                     If pass = 1 Then
-                        LegendLayout.CheckNewColumn(columnIndex, legend.GLab(groupIndex).NewColumn, legend)
+                        LegendLayout.StartNewColumn(columnIndex, legend.GLab(groupIndex).NewColumn, legend)
                     End If
                     If .CustomTitle = 1 Then : titleLine = CType(.Title.Clone(), ChartStructures.TextLineStructure)
                     End If

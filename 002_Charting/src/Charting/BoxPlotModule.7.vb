@@ -98,7 +98,7 @@ Partial Module BoxPlotModule
                     ' unchanged.
                     Case 0
                         If pass = 1 Then
-                            LegendLayout.CheckColumnBreak(columnCount, plot.Legend.TLab(labelIndex).NewColumn, plot.Legend)
+                            LegendLayout.StartNewColumn(columnCount, plot.Legend.TLab(labelIndex).NewColumn, plot.Legend)
                         End If
                         '*****************************************************************
                         'Select case for color being used for legends
@@ -407,7 +407,7 @@ Partial Module BoxPlotModule
                                 For groupIndex = 1 To plot.PD.NumGroups
                                     If plot.Legend.GLab(groupIndex).Show <> 0 Then
                                         If pass = 1 Then
-                                            LegendLayout.CheckColumnBreak(columnCount, plot.Legend.TLab(labelIndex).NewColumn, plot.Legend)
+                                            LegendLayout.StartNewColumn(columnCount, plot.Legend.TLab(labelIndex).NewColumn, plot.Legend)
                                         End If
                                         '*****************************************************************
                                         'Set the group in the array to be the same as the legend for the groups
@@ -667,7 +667,7 @@ Partial Module BoxPlotModule
                                 For symbolGroup = 1 To plot.PD.NumGroups
                                     If plot.Legend.GLab(symbolGroup).Show <> 0 Then
                                         If pass = 1 Then
-                                            LegendLayout.CheckColumnBreak(columnCount, plot.Legend.TLab(labelIndex).NewColumn, plot.Legend)
+                                            LegendLayout.StartNewColumn(columnCount, plot.Legend.TLab(labelIndex).NewColumn, plot.Legend)
                                         End If
                                         connector.Line.Grp = symbolGroup
                                         '*****************************************************************

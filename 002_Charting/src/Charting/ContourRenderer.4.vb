@@ -431,7 +431,7 @@ Namespace Charting
                     Case 2 'line
                         Call LegendLayout.DrawVerticalLabels(stage, plot.NumLines, plot.Legend, plot.ExtraLines, plot.Line, gr)
                     Case 3 'text list
-                        Call LegendLayout.DrawLegendExtraSymbols(stage, plot.Legend, plot.ExtraSymbols, gr)
+                        Call LegendLayout.DrawExtraSymbolEntries(stage, plot.Legend, plot.ExtraSymbols, gr)
                 End Select
             Next k
         End Sub
@@ -475,7 +475,7 @@ Namespace Charting
                         ' use the custom label for legend
                         labelText = legend.GLab(groupIndex).TxT.Text
                     End If
-                    Call LegendLayout.DrawLegendGroupEntry(0, stage, groupIndex, entryId, labelText, groupIndex = firstShown, groupIndex = lastShown, legend, lineFormat, gr)
+                    Call LegendLayout.DrawLegendEntry(0, stage, groupIndex, entryId, labelText, groupIndex = firstShown, groupIndex = lastShown, legend, lineFormat, gr)
                 End If 'end of show
             Next k ' end of group
         End Sub

@@ -359,7 +359,7 @@ Friend Sub RenderContour( _
                           e.GridLine1(1), _
                           e.GridLine2(1))
 
-      LegendLayout.SetNumLegendEntries(e.PlotData.NumGroups, e.Legend)
+      LegendLayout.UpdateLegendVisibility(e.PlotData.NumGroups, False, e.Legend)
 
       LegendLayout.LayoutLegendSections(1, e.Legend, gr)
       DrawLegendEntries(1, e, gr)

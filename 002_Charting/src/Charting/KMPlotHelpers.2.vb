@@ -54,7 +54,7 @@ Partial Module KMPlotHelpers
             ' and the label of group 2 read the same, e.g. the prefix followed by "2".
             KMPlotIn.SpInParms.GroupName(Group) = StringTable2.GetText(60663) & Group.ToString
         Next Group
-        KMPlotIn.SpInParms.Labels.WMFLabels()
+        KMPlotIn.SpInParms.Labels.SetDefaults()
 
 
         Select Case KMPlot.DataType

@@ -334,7 +334,7 @@ Partial Module KMPlotHelpers
                     LegendLayout.DrawVerticalLabels(Task, P.NumLines, P.Legend, P.ExtraLines, P.Line, g)
                     'extra symbols
                 Case 3
-                    LegendLayout.DrawSymbolLabels(Task, P.Legend, P.ExtraSymbols, g)
+                    LegendLayout.DrawExtraSymbolEntries(Task, P.Legend, P.ExtraSymbols, g)
             End Select
         Next
     End Sub

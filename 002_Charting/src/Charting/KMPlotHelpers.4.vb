@@ -461,19 +461,19 @@ Partial Module KMPlotHelpers
         ' DETERMINE EXACT POSITIONS
         d.Meta.AxisExactLoc(0) = AxisGeometry.AxisLineLoc(d.Axis(0).CrossesAxis, d.Axis(0).ScaleOpposite,
                                  d.Axis(0).LogBaseIdOpposite, d.Meta.AxisLineLoc(0),
-                                 d.Meta.AxisLineLoc(1), d.Meta.Intercept(d.Meta.XIndex), d.Meta.Slope(d.Meta.XIndex))
+                                 d.Meta.AxisLineLoc(1), d.Meta.Intercept(d.Meta.iX), d.Meta.Slope(d.Meta.iX))
         ' Left and right axes use the XIndex mapping and top and bottom the YIndex mapping. Each
         ' call takes its own line position and the opposite one, so all four AxisLineLoc values
         ' must be set first.
         d.Meta.AxisExactLoc(1) = AxisGeometry.AxisLineLoc(d.Axis(1).CrossesAxis, d.Axis(1).ScaleOpposite,
                                  d.Axis(1).LogBaseIdOpposite, d.Meta.AxisLineLoc(1),
-                                 d.Meta.AxisLineLoc(0), d.Meta.Intercept(d.Meta.XIndex), d.Meta.Slope(d.Meta.XIndex))
+                                 d.Meta.AxisLineLoc(0), d.Meta.Intercept(d.Meta.iX), d.Meta.Slope(d.Meta.iX))
         d.Meta.AxisExactLoc(2) = AxisGeometry.AxisLineLoc(d.Axis(2).CrossesAxis, d.Axis(2).ScaleOpposite,
                                  d.Axis(2).LogBaseIdOpposite, d.Meta.AxisLineLoc(2),
-                                 d.Meta.AxisLineLoc(3), d.Meta.Intercept(d.Meta.YIndex), d.Meta.Slope(d.Meta.YIndex))
+                                 d.Meta.AxisLineLoc(3), d.Meta.Intercept(d.Meta.iY), d.Meta.Slope(d.Meta.iY))
         d.Meta.AxisExactLoc(3) = AxisGeometry.AxisLineLoc(d.Axis(3).CrossesAxis, d.Axis(3).ScaleOpposite,
                                  d.Axis(3).LogBaseIdOpposite, d.Meta.AxisLineLoc(3),
-                                 d.Meta.AxisLineLoc(2), d.Meta.Intercept(d.Meta.YIndex), d.Meta.Slope(d.Meta.YIndex))
+                                 d.Meta.AxisLineLoc(2), d.Meta.Intercept(d.Meta.iY), d.Meta.Slope(d.Meta.iY))
 
 
     End Sub

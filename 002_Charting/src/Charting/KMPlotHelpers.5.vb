@@ -77,7 +77,7 @@ Partial Module KMPlotHelpers
 									' group.
 									If refValues(refIdx) > lineData(groupIdx).XYData(lineData(groupIdx).NumDataPoints).X Then Continue For
 
-									If Not LineRenderer.UseThisData(refValues(refIdx), lineData(groupIdx).XYData(pointIdx).Y, plot.Meta) Then
+									If Not LineRenderer.IsInPlotArea(refValues(refIdx), lineData(groupIdx).XYData(pointIdx).Y, plot.Meta) Then
 										' When this point is rejected, the group gets no line for
 										' this value; earlier steps are not tried.
 										Exit For
@@ -175,7 +175,7 @@ Partial Module KMPlotHelpers
 
 									If isMatch Then
 
-										If Not LineRenderer.UseThisData(lineData(vGroupIdx).XYData(vPointIdx).X, refValues(vRefIdx), plot.Meta) Then
+										If Not LineRenderer.IsInPlotArea(lineData(vGroupIdx).XYData(vPointIdx).X, refValues(vRefIdx), plot.Meta) Then
 											Exit For
 										End If
 

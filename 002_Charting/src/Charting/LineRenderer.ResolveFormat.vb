@@ -19,5 +19,11 @@ Partial Module LineRenderer
         Return GetFillFormat(fillGroups, firstLines, secondLines)
     End Function
 
+    ''' <summary>The fill format of group groupIndex, as GetFillFormat gives it with three line groups.</summary>
+    Friend Function GetFillFormat(ByVal groupIndex As Integer, ByVal fillGroups As ChartStructures.FillGroupsStructure, ByVal firstLines As ChartStructures.LineGroupsStructure, ByVal secondLines As ChartStructures.LineGroupsStructure, ByVal thirdLines As ChartStructures.LineGroupsStructure) As ChartStructures.FillFormatStructure
+        fillGroups.Grp = groupIndex
+        Return GetFillFormat(fillGroups, firstLines, secondLines, thirdLines)
+    End Function
+
 End Module
 End Namespace

@@ -672,7 +672,7 @@ Friend Module ParetoChartRenderer
                 Case 1
                     LegendLayout.DrawVerticalLabels(pass, chart.NumLines, chart.Legend, chart.ExtraLines, chart.Line, canvas)
                 Case 2
-                    LegendLayout.DrawSymbolEntries(pass, chart.Legend, chart.ExtraSymbols, canvas)
+                    LegendLayout.DrawExtraSymbolEntries(pass, chart.Legend, chart.ExtraSymbols, canvas)
             End Select
         Next
     End Sub

@@ -210,7 +210,7 @@ Partial Module RosePlotRenderer
                 ChartAxisHelpers.LayoutAxisLabelsAtZero(plot.Axis(3), emptyText, canvas)
                 ChartAxisHelpers.LayoutAxisLabelsAtZero(plot.Axis(2), emptyText, canvas)
                 AxisRangeCalculator.InitExtraLines(plot.NumExtraLines, plot.ExtraLines, plot.ExtraLineAddEnds, plot.GridLine1(0), plot.GridLine2(0), plot.GridLine1(1), plot.GridLine2(1))
-                LegendLayout.InitLegend(plot.PlotData.NumGroups, plot.Legend)
+                LegendLayout.UpdateLegendVisibility(plot.PlotData.NumGroups, False, plot.Legend)
                 LegendLayout.LayoutLegendSections(1, plot.Legend, canvas)
                 LegendLayout.BuildRoseLegendEntries(1, plot, canvas)
                 ' The first pass leaves a count in NumEntries. The array is then re-created
