@@ -41,7 +41,7 @@ Partial Module BoxPlotModule
 				Avg = BoxPlotFrm.ShowDialog
 
 				' On cancel, the caller's InString is kept and the plot is still drawn with it.
-				If Not BoxPlotFrm.Cancel Then
+				If Not BoxPlotFrm.Cancelled Then
 					SPInParms.InString(0) = Frm.BPStructureIn.InString
 				End If
 				' The next request gets a fresh default form instance.

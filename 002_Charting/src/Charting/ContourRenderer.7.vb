@@ -48,7 +48,7 @@ Partial Module ContourRenderer
                     .ContourInput.InString = variables(variableIndex).Options(0)
                     .ContourInput.XYZData = plotPoints.Clone
                     Dim result As System.Windows.Forms.DialogResult = AppContext.ChartFormFactory.ContourPlotForm().ShowDialog
-                    If Not AppContext.ChartFormFactory.ContourPlotForm().WasCancelled Then variables(variableIndex).Options(0) = .ContourInput.InString
+                    If Not AppContext.ChartFormFactory.ContourPlotForm().Cancelled Then variables(variableIndex).Options(0) = .ContourInput.InString
                 End With
                 ' The form is disposed after every dialog, cancelled or not.
                 Call AppContext.ChartFormFactory.ContourPlotForm().Dispose()

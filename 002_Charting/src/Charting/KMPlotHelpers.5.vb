@@ -276,7 +276,7 @@ Partial Module KMPlotHelpers
 					refVals.Format.NumDecimals = refVals.Format.NumCustomDecimals
 				End If
 				' Must run after NumDecimals is set so the format string reflects it.
-				refVals.Format.SetNumberFormat()
+				refVals.Format.BuildFormatStrings()
 				labelText = Format(value, refVals.Format.OutNumberFormatString)
 			End If
 			label.Text = labelText

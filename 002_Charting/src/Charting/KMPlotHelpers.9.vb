@@ -47,7 +47,7 @@ Partial Module KMPlotHelpers
                 With Me
                     .Legend.Initialize()
                     .Labs.Clear()
-                    ClearPlotData(.PD)
+                    ResetPlotDimensions(.PD)
                     .Meta.Initialize()
 
                     I += 1

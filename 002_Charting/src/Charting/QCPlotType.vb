@@ -65,7 +65,7 @@ Partial Module AxisLayoutModule
                 AppContext.ChartFormFactory.GetQCPlotFrm().ShowDialog()
                 ' The edited string is written back only when the dialog was not cancelled.
                 ' Cancelling keeps the original value in COLS(RowNum).Data(0).
-                If AppContext.ChartFormFactory.GetQCPlotFrm().Canceled = False Then
+                If AppContext.ChartFormFactory.GetQCPlotFrm().Cancelled = False Then
                     COLS(RowNum).Data(0) = QCPF.InFm.InString
                 End If
                 ' The form is disposed only after its result has been read.
