@@ -316,8 +316,8 @@ Partial Module BarChartRenderer
                 ' Drops unused slots so NewPlotData ends at the last row stored.
                 ReDim Preserve NewPlotData(iDataRange)
 
-                ChartAxisHelpers.SetAxisVisibility(BarC.Axis(BarC.Meta.LoGrp).Line.Active, BarC.Axis(BarC.Meta.LoGrp).Ref.Active, BarC.Meta.ShowAxis(BarC.Meta.LoNum), BarC.Meta.ShowAxis(BarC.Meta.HiNum))
-                ChartAxisHelpers.SetAxisVisibility(BarC.Axis(BarC.Meta.LoNum).Line.Active, BarC.Axis(BarC.Meta.LoNum).Ref.Active, BarC.Meta.ShowAxis(BarC.Meta.LoGrp), BarC.Meta.ShowAxis(BarC.Meta.HiGrp))
+                ChartAxisHelpers.DoubleLineAxisAdj(BarC.Axis(BarC.Meta.LoGrp).Line.Active, BarC.Axis(BarC.Meta.LoGrp).Ref.Active, BarC.Meta.ShowAxis(BarC.Meta.LoNum), BarC.Meta.ShowAxis(BarC.Meta.HiNum))
+                ChartAxisHelpers.DoubleLineAxisAdj(BarC.Axis(BarC.Meta.LoNum).Line.Active, BarC.Axis(BarC.Meta.LoNum).Ref.Active, BarC.Meta.ShowAxis(BarC.Meta.LoGrp), BarC.Meta.ShowAxis(BarC.Meta.HiGrp))
                 BarC.PD.LogScale(iXaxis) = BarC.Axis(BarC.Meta.HiGrp).Scale
                 BarC.PD.LogScale(iYaxis) = BarC.Axis(BarC.Meta.LoNum).Scale
                 AxisRangeCalculator.SetAxisRange(BarC.Axis(BarC.Meta.HiGrp), BarC.Axis(BarC.Meta.LoGrp), MinX, MaxX)

@@ -507,8 +507,8 @@ Namespace Charting
         Friend Sub UpdateAxisVisibility(ByRef plot As ContourPlotType)
             ' Axis(3) decides ShowAxis(0) and ShowAxis(1); Axis(0) decides ShowAxis(3) and
             ' ShowAxis(2), in that argument order.
-            Call ChartAxisHelpers.SetAxisVisibility(plot.Axis(3).Line.Active, plot.Axis(3).Ref.Active, plot.Meta.ShowAxis(0), plot.Meta.ShowAxis(1))
-            Call ChartAxisHelpers.SetAxisVisibility(plot.Axis(0).Line.Active, plot.Axis(0).Ref.Active, plot.Meta.ShowAxis(3), plot.Meta.ShowAxis(2))
+            Call ChartAxisHelpers.DoubleLineAxisAdj(plot.Axis(3).Line.Active, plot.Axis(3).Ref.Active, plot.Meta.ShowAxis(0), plot.Meta.ShowAxis(1))
+            Call ChartAxisHelpers.DoubleLineAxisAdj(plot.Axis(0).Line.Active, plot.Axis(0).Ref.Active, plot.Meta.ShowAxis(3), plot.Meta.ShowAxis(2))
         End Sub
 
         ' Interpolates the data onto a grid of XSlices x YSlices cells by inverse distance weighting.

@@ -246,7 +246,7 @@ Partial Module ContourRenderer
                 Else
                     R.Format.NumDecimals = R.Format.NumCustomDecimals
                 End If
-                R.Format.Make_OutNumberFormatString()
+                R.Format.BuildFormatStrings()
                 TempStr = Format(ContourVal, R.Format.OutNumberFormatString)
                 T.Text = TempStr
                 TextMeasurer.MeasureText(T, LenX, LenY, GraphDevice)

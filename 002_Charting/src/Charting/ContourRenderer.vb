@@ -351,7 +351,7 @@ Friend Sub RenderContour( _
       Next i
 
       ' Format the extra lines
-      AxisRangeCalculator.ExtraLineRefDrawing(e.NumExtraLines, _
+      AxisRangeCalculator.InitExtraLines(e.NumExtraLines, _
                           e.ExtraLines, _
                           e.ExtraLineAddEnds, _
                           e.GridLine1(0), _
