@@ -150,7 +150,7 @@ Namespace Charting
                                 ' gradTop.
                                 labelFraction = (plot.GradientLegend.GradientLabelValues(labelIndex) - minZ) / (maxZ - minZ)
                                 labelY = gradBottom + labelFraction * (gradTop - gradBottom)
-                                Call AxisRangeCalculator.GetScaledTextMaxSize(plot.GradientLegend.Label, plot.GradientLegend.LabelMaxLength, plot.GradientLegend.LabelMaxHeight, plot.GradientLegend.LabelLeft, labelY, 1, gr)
+                                Call AxisRangeCalculator.DrawText(plot.GradientLegend.Label, plot.GradientLegend.LabelMaxLength, plot.GradientLegend.LabelMaxHeight, plot.GradientLegend.LabelLeft, labelY, 1, gr)
                             Next labelIndex
                         End If
 
@@ -160,7 +160,7 @@ Namespace Charting
                             Else
                                 plot.GradientLegend.Title.Rotation(0) = 0
                             End If
-                            Call ChartHelpers.DrawScaledText(plot.GradientLegend.TitleLeft, plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.GradientLegend.Title, gr)
+                            Call ChartHelpers.DrawTitle(plot.GradientLegend.TitleLeft, plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.GradientLegend.Title, gr)
                         End If
                     End If
                 End With

@@ -153,7 +153,7 @@ Partial Module ContourRenderer
             End If
 
             ' Graph the contour lines on the graph
-            LineRenderer.GraphColor(0, Contour.ContourSettings.Items(II).Level, _
+            LineRenderer.LineGroupSegments(0, Contour.ContourSettings.Items(II).Level, _
                 Contour.ContourLines.Line, N, TP, XYMinMax, Contour.Meta, GraphDevice)
         Next II
     End Sub
@@ -347,7 +347,7 @@ Partial Module ContourRenderer
                     Next MM
 
                     ' Fill the contour region on the graph
-                    LineRenderer.GraphFill(0, 0, _
+                    LineRenderer.FillPolygon(0, 0, _
                         Contour.ContourLines.Line.Group(Contour.ContourSettings.Items(JJ).Level).Fill, _
                         N, TP, XYMinMax, GraphDevice)
 

@@ -81,7 +81,7 @@ Namespace Charting
                     Meta.Initialize()
 
                     ' Extremes
-                    DataLimits.SetValues()
+                    DataLimits.SetDefaults()
 
 
                     NumOrder = 17

@@ -44,7 +44,7 @@ Partial Module ContourRenderer
 
             Legend.Initialize()
             Labs.Clear()
-            Dim TPD As Object = PlotData.Clear()
+            PlotData.Initialize()
             Meta.Initialize()
             iField = iField + 1
             Version = CInt(ColorConversion.ToDouble2(TString(iField)))
