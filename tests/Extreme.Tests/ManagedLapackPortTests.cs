@@ -1,0 +1,543 @@
+using Extreme.Collections;
+using Extreme.Mathematics;
+using Extreme.Mathematics.LinearAlgebra.Implementation;
+using Xunit;
+
+namespace Extreme.Tests
+{
+    public class ManagedLapackPortTests
+    {
+        [Fact]
+        public void SmallestSingularValueOfTwoColumnsIsZeroOnlyWhenTheyAreParallel()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            var x = new ArraySlice<DoubleComplex>(new[] { new DoubleComplex(3, 0), new DoubleComplex(0, 0) });
+            var y = new ArraySlice<DoubleComplex>(new[] { new DoubleComplex(0, 0), new DoubleComplex(0, 4) });
+            RQ.O(2, x, y, out double ssmin);
+            Assert.Equal(3.0, ssmin, 12);
+
+            x = new ArraySlice<DoubleComplex>(new[] { new DoubleComplex(1, 1), new DoubleComplex(2, 0) });
+            y = new ArraySlice<DoubleComplex>(new[] { new DoubleComplex(2, 2), new DoubleComplex(4, 0) });
+            RQ.O(2, x, y, out ssmin);
+            Assert.Equal(0.0, ssmin, 12);
+        }
+    
+        [Fact]
+        public void RightEigenvectorsOfAQuasiTriangularMatrixSatisfyTheEigenEquation()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            // Eigenvalue 1, and the pair 2 +- 3i from the standardized 2x2 block.
+            double[,] tv = { { 1, 1, 1 }, { 0, 2, -3 }, { 0, 3, 2 } };
+            var t = new Array2D<double>(3, 3);
+            for (int i = 0; i < 3; i++)
+                for (int j = 0; j < 3; j++)
+                    t[i, j] = tv[i, j];
+            var vr = new Array2D<double>(3, 3);
+            RQ.O(MatrixOperationSide.Right, 'A', new Array1D<bool>(3), 3, t, new Array2D<double>(1, 1), vr, 3, out int m,
+                new Array1D<double>(9), out int info);
+            Assert.Equal(0, info);
+            Assert.Equal(3, m);
+            for (int i = 0; i < 3; i++)
+            {
+                double tx = 0, tre = 0, tim = 0;
+                for (int j = 0; j < 3; j++)
+                {
+                    tx += tv[i, j] * vr[j, 0];
+                    tre += tv[i, j] * vr[j, 1];
+                    tim += tv[i, j] * vr[j, 2];
+                }
+                Assert.Equal(1.0 * vr[i, 0], tx, 12);
+                Assert.Equal(2.0 * vr[i, 1] - 3.0 * vr[i, 2], tre, 12);
+                Assert.Equal(3.0 * vr[i, 1] + 2.0 * vr[i, 2], tim, 12);
+            }
+            Assert.NotEqual(0.0, vr[2, 2] * vr[2, 2] + vr[2, 1] * vr[2, 1]);
+        }
+    
+        [Fact]
+        public void DivideAndConquerEigenvectorsOfALargeTridiagonalMatrixSatisfyTheEigenEquation()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            // Order 60 splits into subproblems that are merged through the secular equation.
+            int n = 60;
+            var d0 = new double[n];
+            var e0 = new double[n - 1];
+            for (int i = 0; i < n; i++) d0[i] = 2 + System.Math.Sin(i);
+            for (int i = 0; i < n - 1; i++) e0[i] = 1 + 0.5 * System.Math.Cos(3 * i);
+            var d = new Array1D<double>((double[])d0.Clone());
+            var e = new Array1D<double>((double[])e0.Clone());
+            var q = new Array2D<DoubleComplex>(n, n);
+            for (int i = 0; i < n; i++) q[i, i] = DoubleComplex.One;
+            RQ.O(n, n, d, e, q, new Array2D<DoubleComplex>(n, n), n, new Array1D<double>(1 + 4 * n + 2 * n * 6 + 3 * n * n),
+                new Array1D<int>(6 + 6 * n + 5 * n * 6), out int info);
+            Assert.Equal(0, info);
+            for (int k = 0; k < n; k++)
+            {
+                if (k > 0) Assert.True(d[k - 1] <= d[k]);
+                double norm2 = 0;
+                for (int i = 0; i < n; i++) norm2 += DoubleComplex.Abs(q[i, k]) * DoubleComplex.Abs(q[i, k]);
+                Assert.Equal(1.0, norm2, 10);
+                for (int i = 0; i < n; i++)
+                {
+                    DoubleComplex tq = d0[i] * q[i, k];
+                    if (i > 0) tq += e0[i - 1] * q[i - 1, k];
+                    if (i < n - 1) tq += e0[i] * q[i + 1, k];
+                    Assert.True(DoubleComplex.Abs(tq - d[k] * q[i, k]) < 1e-10);
+                }
+            }
+        }
+    
+        [Fact]
+        public void HermitianEigenvectorsByDivideAndConquerSatisfyTheEigenEquation()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            int n = 40;
+            var h = new DoubleComplex[n, n];
+            for (int i = 0; i < n; i++)
+                for (int j = i; j < n; j++)
+                {
+                    h[i, j] = i == j ? new DoubleComplex(System.Math.Cos(i), 0) : new DoubleComplex(System.Math.Sin(i + 2 * j), System.Math.Cos(3 * i - j)) / (1 + j - i);
+                    h[j, i] = DoubleComplex.Conjugate(h[i, j]);
+                }
+            var a = new Array2D<DoubleComplex>(n, n);
+            for (int i = 0; i < n; i++)
+                for (int j = 0; j < n; j++)
+                    a[i, j] = h[i, j];
+            var w = new Array1D<double>(n);
+            var work = new Array1D<DoubleComplex>(1);
+            var rwork = new Array1D<double>(1);
+            var iwork = new Array1D<int>(1);
+            RQ.O('V', MatrixTriangle.Upper, n, a, w, work, -1, rwork, -1, iwork, -1, out int info);
+            int lwork = (int)work[0].Re, lrwork = (int)rwork[0], liwork = iwork[0];
+            RQ.O('V', MatrixTriangle.Upper, n, a, w, new Array1D<DoubleComplex>(lwork), lwork, new Array1D<double>(lrwork), lrwork,
+                new Array1D<int>(liwork), liwork, out info);
+            Assert.Equal(0, info);
+            for (int k = 0; k < n; k++)
+                for (int i = 0; i < n; i++)
+                {
+                    DoubleComplex hv = DoubleComplex.Zero;
+                    for (int j = 0; j < n; j++) hv += h[i, j] * a[j, k];
+                    Assert.True(DoubleComplex.Abs(hv - w[k] * a[i, k]) < 1e-10);
+                }
+            double norm2 = 0;
+            for (int i = 0; i < n; i++) norm2 += DoubleComplex.Abs(a[i, 0]) * DoubleComplex.Abs(a[i, 0]);
+            Assert.Equal(1.0, norm2, 10);
+        }
+
+        [Fact]
+        public void ComplexCholeskyFactorReproducesTheHermitianMatrix()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            var h = new DoubleComplex[,] { { 4, new DoubleComplex(1, 1), 0 }, { new DoubleComplex(1, -1), 5, new DoubleComplex(0, 2) }, { 0, new DoubleComplex(0, -2), 6 } };
+            var a = new Array2D<DoubleComplex>(3, 3);
+            for (int i = 0; i < 3; i++)
+                for (int j = 0; j < 3; j++)
+                    a[i, j] = h[i, j];
+            RQ.AB(MatrixTriangle.Lower, 3, a, out int info);
+            Assert.Equal(0, info);
+            for (int i = 0; i < 3; i++)
+                for (int j = 0; j <= i; j++)
+                {
+                    DoubleComplex s = DoubleComplex.Zero;
+                    for (int k = 0; k <= j; k++) s += a[i, k] * DoubleComplex.Conjugate(a[j, k]);
+                    Assert.True(DoubleComplex.Abs(s - h[i, j]) < 1e-12);
+                }
+        }
+    
+        [Fact]
+        public void SymmetricEigenvectorsByDivideAndConquerSatisfyTheEigenEquation()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            int n = 40;
+            var s = new double[n, n];
+            for (int i = 0; i < n; i++)
+                for (int j = i; j < n; j++)
+                    s[i, j] = s[j, i] = i == j ? System.Math.Cos(i) : System.Math.Sin(i + 2 * j) / (1 + j - i);
+            foreach (var uplo in new[] { MatrixTriangle.Upper, MatrixTriangle.Lower })
+            {
+                var a = new Array2D<double>(n, n);
+                for (int i = 0; i < n; i++)
+                    for (int j = 0; j < n; j++)
+                        a[i, j] = s[i, j];
+                int lwork = 1 + 6 * n + 2 * n * n, liwork = 3 + 5 * n;
+                var w = new Array1D<double>(n);
+                RQ.O('V', uplo, n, a, w, new Array1D<double>(lwork), lwork, new Array1D<int>(liwork), liwork, out int info);
+                Assert.Equal(0, info);
+                for (int k = 0; k < n; k++)
+                {
+                    double norm2 = 0;
+                    for (int i = 0; i < n; i++)
+                    {
+                        double sv = 0;
+                        for (int j = 0; j < n; j++) sv += s[i, j] * a[j, k];
+                        Assert.Equal(w[k] * a[i, k], sv, 10);
+                        norm2 += a[i, k] * a[i, k];
+                    }
+                    Assert.Equal(1.0, norm2, 10);
+                }
+            }
+        }
+    
+        [Fact]
+        public void LuFactorizationSolvesASmallSystem()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            // A * (1, -2, 3) = (8, -11, -3); the first pivot is the 3 in the last row.
+            double[,] av = { { 2, 1, 2 }, { 1, -3, -1 }, { 3, 4, 0 } };
+            var a = new Array2D<double>(3, 3);
+            for (int i = 0; i < 3; i++)
+                for (int j = 0; j < 3; j++)
+                    a[i, j] = av[i, j];
+            var ipiv = new Array1D<int>(3);
+            RQ.V(3, 3, a, ipiv, out int info);
+            Assert.Equal(0, info);
+            Assert.Equal(3, ipiv[0]);
+            var b = new Array2D<double>(3, 1);
+            b[0, 0] = 6; b[1, 0] = 4; b[2, 0] = -5;
+            RQ.Z(TransposeOperation.None, 3, 1, a, ipiv, b, out info);
+            Assert.Equal(0, info);
+            Assert.Equal(1.0, b[0, 0], 12);
+            Assert.Equal(-2.0, b[1, 0], 12);
+            Assert.Equal(3.0, b[2, 0], 12);
+        }
+
+        [Fact]
+        public void BidiagonalSingularValueDecompositionReproducesTheMatrix()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            // Order 5 goes through DLASDQ, order 40 through the divide and conquer.
+            foreach (int n in new[] { 5, 40 })
+            {
+                var d0 = new double[n];
+                var e0 = new double[n - 1];
+                for (int i = 0; i < n; i++) d0[i] = 1 + System.Math.Abs(System.Math.Sin(3 * i));
+                for (int i = 0; i < n - 1; i++) e0[i] = System.Math.Cos(2 * i);
+                var d = new Array1D<double>((double[])d0.Clone());
+                var e = new Array1D<double>((double[])e0.Clone());
+                var u = new Array2D<double>(n, n);
+                var vt = new Array2D<double>(n, n);
+                RQ.O(MatrixTriangle.Upper, 'I', n, d, e, u, vt, new Array1D<double>(1), new Array1D<int>(1),
+                    new Array1D<double>(3 * n * n + 4 * n), new Array1D<int>(8 * n), out int info);
+                Assert.Equal(0, info);
+                for (int i = 0; i < n; i++)
+                    for (int j = 0; j < n; j++)
+                    {
+                        double b = 0;
+                        for (int k = 0; k < n; k++) b += u[i, k] * d[k] * vt[k, j];
+                        double expected = i == j ? d0[i] : j == i + 1 ? e0[i] : 0.0;
+                        Assert.Equal(expected, b, 10);
+                    }
+                for (int k = 1; k < n; k++) Assert.True(d[k - 1] >= d[k]);
+            }
+        }
+    
+        [Fact]
+        public void GeneralEigenvectorsSatisfyTheEigenEquation()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            int n = 6;
+            var av = new double[n, n];
+            for (int i = 0; i < n; i++)
+                for (int j = 0; j < n; j++)
+                    av[i, j] = System.Math.Sin(1 + i + 3 * j) + (j == (i + 1) % n ? 2 : 0);
+            var a = new Array2D<double>(n, n);
+            for (int i = 0; i < n; i++)
+                for (int j = 0; j < n; j++)
+                    a[i, j] = av[i, j];
+            var wr = new Array1D<double>(n);
+            var wi = new Array1D<double>(n);
+            var vr = new Array2D<double>(n, n);
+            var work = new Array1D<double>(1);
+            RQ.Z('N', 'V', n, a, wr, wi, new Array2D<double>(1, 1), vr, work, -1, out int info);
+            int lwork = (int)work[0];
+            RQ.Z('N', 'V', n, a, wr, wi, new Array2D<double>(1, 1), vr, new Array1D<double>(lwork), lwork, out info);
+            Assert.Equal(0, info);
+            bool complexPair = false;
+            for (int k = 0; k < n; k++)
+            {
+                // A real eigenvalue has its vector in column k; a pair (wi > 0 first) has the real
+                // part in column k and the imaginary part in column k + 1.
+                double[] re = new double[n], im = new double[n];
+                for (int i = 0; i < n; i++)
+                {
+                    re[i] = vr[i, k];
+                    im[i] = wi[k] > 0 ? vr[i, k + 1] : wi[k] < 0 ? -vr[i, k] : 0;
+                    if (wi[k] < 0) re[i] = vr[i, k - 1];
+                }
+                if (wi[k] != 0) complexPair = true;
+                for (int i = 0; i < n; i++)
+                {
+                    double sre = 0, sim = 0;
+                    for (int j = 0; j < n; j++) { sre += av[i, j] * re[j]; sim += av[i, j] * im[j]; }
+                    Assert.Equal(wr[k] * re[i] - wi[k] * im[i], sre, 10);
+                    Assert.Equal(wr[k] * im[i] + wi[k] * re[i], sim, 10);
+                }
+            }
+            Assert.True(complexPair);
+        }
+
+        [Fact]
+        public void QrFactorizationReproducesTheMatrix()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            int m = 5, n = 3;
+            var av = new double[m, n];
+            var a = new Array2D<double>(m, n);
+            for (int i = 0; i < m; i++)
+                for (int j = 0; j < n; j++)
+                    a[i, j] = av[i, j] = System.Math.Cos(i * n + j) + (i == j ? 3 : 0);
+            var tau = new Array1D<double>(n);
+            RQ.V(m, n, a, tau, new Array1D<double>(64 * n), 64 * n, out int info);
+            Assert.Equal(0, info);
+            var r = new double[n, n];
+            for (int i = 0; i < n; i++)
+                for (int j = i; j < n; j++)
+                    r[i, j] = a[i, j];
+            RQ.DORGQR(m, n, n, a, tau, new Array1D<double>(64 * n), 64 * n, out info);
+            Assert.Equal(0, info);
+            for (int i = 0; i < m; i++)
+                for (int j = 0; j < n; j++)
+                {
+                    double qr = 0;
+                    for (int k = 0; k <= j; k++) qr += a[i, k] * r[k, j];
+                    Assert.Equal(av[i, j], qr, 12);
+                }
+        }
+    
+        [Fact]
+        public void PivotedQrFactorizationReproducesThePermutedMatrix()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            // Order 150 runs the blocked steps (DLAQPS), the last columns the unblocked ones (DLAQP2).
+            foreach (int n in new[] { 5, 150 })
+            {
+                int m = n + 1;
+                var av = new double[m, n];
+                var a = new Array2D<double>(m, n);
+                for (int i = 0; i < m; i++)
+                    for (int j = 0; j < n; j++)
+                        a[i, j] = av[i, j] = System.Math.Sin(i * 7 + j * j + 0.3 * i * j);
+                var jpvt = new Array1D<int>(n);
+                var tau = new Array1D<double>(n);
+                var work = new Array1D<double>(1);
+                RQ.O(m, n, a, jpvt, tau, work, -1, out int info);
+                int lwork = (int)work[0];
+                RQ.O(m, n, a, jpvt, tau, new Array1D<double>(lwork), lwork, out info);
+                Assert.Equal(0, info);
+                var r = new double[n, n];
+                for (int i = 0; i < n; i++) for (int j = i; j < n; j++) r[i, j] = a[i, j];
+                RQ.DORGQR(m, n, n, a, tau, new Array1D<double>(64 * n), 64 * n, out info);
+                for (int i = 0; i < m; i++)
+                    for (int j = 0; j < n; j++)
+                    {
+                        double qr = 0;
+                        for (int k = 0; k <= j; k++) qr += a[i, k] * r[k, j];
+                        Assert.Equal(av[i, jpvt[j] - 1], qr, 10);
+                    }
+                for (int k = 1; k < n; k++) Assert.True(System.Math.Abs(r[k - 1, k - 1]) >= System.Math.Abs(r[k, k]) - 1e-12);
+            }
+        }
+    
+        [Fact]
+        public void ComplexLuFactorizationSolvesASmallSystem()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            // [1 i; 2 1] x = b for x = (2, 1 + i); the first pivot is the 2 in the second row.
+            var a = new Array2D<DoubleComplex>(2, 2);
+            a[0, 0] = 1; a[0, 1] = new DoubleComplex(0, 1); a[1, 0] = 2; a[1, 1] = 1;
+            var x = new[] { new DoubleComplex(2, 0), new DoubleComplex(1, 1) };
+            var b = new Array2D<DoubleComplex>(2, 1);
+            b[0, 0] = a[0, 0] * x[0] + a[0, 1] * x[1];
+            b[1, 0] = a[1, 0] * x[0] + a[1, 1] * x[1];
+            var ipiv = new Array1D<int>(2);
+            RQ.ZGETRF(2, 2, a, ipiv, out int info);
+            Assert.Equal(0, info);
+            Assert.Equal(2, ipiv[0]);
+            RQ.ZGETRS(TransposeOperation.None, 2, 1, a, ipiv, b, out info);
+            Assert.True(DoubleComplex.Abs(b[0, 0] - x[0]) < 1e-14);
+            Assert.True(DoubleComplex.Abs(b[1, 0] - x[1]) < 1e-14);
+        }
+    
+        [Fact]
+        public void SymmetricIndefiniteFactorizationSolvesASystem()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            // Order 100 goes through the blocked panels (DLASYF), order 5 through DSYTF2.
+            foreach (int n in new[] { 5, 100 })
+                foreach (var uplo in new[] { MatrixTriangle.Upper, MatrixTriangle.Lower })
+                {
+                    var s = new double[n, n];
+                    for (int i = 0; i < n; i++)
+                        for (int j = i; j < n; j++)
+                            s[i, j] = s[j, i] = i == j ? System.Math.Sin(5 * i) : System.Math.Cos(i + 3 * j);
+                    var a = new Array2D<double>(n, n);
+                    var b = new Array2D<double>(n, 1);
+                    for (int i = 0; i < n; i++)
+                    {
+                        for (int j = 0; j < n; j++)
+                        {
+                            a[i, j] = s[i, j];
+                            b[i, 0] += s[i, j] * (j + 1);
+                        }
+                    }
+                    var ipiv = new Array1D<int>(n);
+                    RQ.O(uplo, n, a, ipiv, new Array1D<double>(64 * n), 64 * n, out int info);
+                    Assert.Equal(0, info);
+                    RQ.V(uplo, n, 1, a, ipiv, b, out info);
+                    Assert.Equal(0, info);
+                    for (int i = 0; i < n; i++)
+                        Assert.Equal(i + 1.0, b[i, 0], 8);
+                }
+        }
+    
+        [Fact]
+        public void BlockedHermitianIndefiniteFactorizationSolvesASystem()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            // Order 100 factors panels with 2 by 2 pivots, whose pivot entries the solve reads.
+            int n = 100;
+            foreach (var uplo in new[] { MatrixTriangle.Upper, MatrixTriangle.Lower })
+            {
+                var a = new Array2D<DoubleComplex>(n, n);
+                var b = new Array2D<DoubleComplex>(n, 1);
+                for (int i = 0; i < n; i++)
+                    for (int j = 0; j < n; j++)
+                    {
+                        a[i, j] = i == j ? System.Math.Sin(5 * i) : System.Math.Cos(System.Math.Min(i, j) + 3 * System.Math.Max(i, j));
+                        b[i, 0] += a[i, j] * (j + 1);
+                    }
+                var ipiv = new Array1D<int>(n);
+                RQ.O(uplo, n, a, ipiv, new Array1D<DoubleComplex>(64 * n), 64 * n, out int info);
+                Assert.Equal(0, info);
+                RQ.O(uplo, n, 1, a, ipiv, b, out info);
+                for (int i = 0; i < n; i++)
+                    Assert.True(DoubleComplex.Abs(b[i, 0] - (i + 1)) < 1e-8);
+            }
+        }
+    
+        [Fact]
+        public void SingularValueDecompositionReproducesTheMatrix()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            // Tall and wide shapes, all and leading vectors; 30 by 40 runs the divide and conquer.
+            foreach (var (m, n, jobz) in new[] { (5, 3, 'A'), (3, 5, 'A'), (30, 40, 'S'), (40, 30, 'O') })
+            {
+                int k = System.Math.Min(m, n);
+                var av = new double[m, n];
+                var a = new Array2D<double>(m, n);
+                for (int i = 0; i < m; i++)
+                    for (int j = 0; j < n; j++)
+                        a[i, j] = av[i, j] = System.Math.Sin(i + 2 * j + 0.5 * i * j);
+                var s = new Array1D<double>(k);
+                var u = new Array2D<double>(m, jobz == 'A' ? m : k);
+                var vt = new Array2D<double>(jobz == 'A' ? n : k, n);
+                var work = new Array1D<double>(1);
+                var iwork = new Array1D<int>(8 * k);
+                RQ.Dgesdd(jobz, m, n, a, s, u, vt, work, -1, iwork, out int info);
+                int lwork = (int)work[0];
+                RQ.Dgesdd(jobz, m, n, a, s, u, vt, new Array1D<double>(lwork), lwork, iwork, out info);
+                Assert.Equal(0, info);
+                var uu = jobz == 'O' ? a : u;
+                for (int i = 0; i < m; i++)
+                    for (int j = 0; j < n; j++)
+                    {
+                        double usv = 0;
+                        for (int l = 0; l < k; l++) usv += uu[i, l] * s[l] * vt[l, j];
+                        Assert.Equal(av[i, j], usv, 10);
+                    }
+                for (int l = 1; l < k; l++) Assert.True(s[l - 1] >= s[l]);
+            }
+        }
+    
+        [Fact]
+        public void ComplexEigenvectorsSatisfyTheEigenEquation()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            int n = 7;
+            var av = new DoubleComplex[n, n];
+            var a = new Array2D<DoubleComplex>(n, n);
+            for (int i = 0; i < n; i++)
+                for (int j = 0; j < n; j++)
+                    a[i, j] = av[i, j] = new DoubleComplex(System.Math.Sin(i + 2 * j), System.Math.Cos(3 * i - j));
+            var w = new Array1D<DoubleComplex>(n);
+            var vl = new Array2D<DoubleComplex>(n, n);
+            var vr = new Array2D<DoubleComplex>(n, n);
+            var work = new Array1D<DoubleComplex>(1);
+            RQ.Zgeev('V', 'V', n, a, w, vl, vr, work, -1, new Array1D<double>(2 * n), out int info);
+            int lwork = (int)work[0].Re;
+            RQ.Zgeev('V', 'V', n, a, w, vl, vr, new Array1D<DoubleComplex>(lwork), lwork, new Array1D<double>(2 * n), out info);
+            Assert.Equal(0, info);
+            for (int k = 0; k < n; k++)
+                for (int i = 0; i < n; i++)
+                {
+                    DoubleComplex av1 = DoubleComplex.Zero, va = DoubleComplex.Zero;
+                    for (int j = 0; j < n; j++)
+                    {
+                        av1 += av[i, j] * vr[j, k];
+                        va += DoubleComplex.Conjugate(vl[j, k]) * av[j, i];
+                    }
+                    Assert.True(DoubleComplex.Abs(av1 - w[k] * vr[i, k]) < 1e-10);
+                    Assert.True(DoubleComplex.Abs(va - w[k] * DoubleComplex.Conjugate(vl[i, k])) < 1e-10);
+                }
+        }
+
+        [Fact]
+        public void ComplexSingularValueDecompositionReproducesTheMatrix()
+        {
+            CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
+            foreach (var (m, n, jobz) in new[] { (5, 3, 'A'), (3, 5, 'S') })
+            {
+                int k = System.Math.Min(m, n);
+                var av = new DoubleComplex[m, n];
+                var a = new Array2D<DoubleComplex>(m, n);
+                for (int i = 0; i < m; i++)
+                    for (int j = 0; j < n; j++)
+                        a[i, j] = av[i, j] = new DoubleComplex(System.Math.Sin(i + 2 * j), System.Math.Cos(i * j));
+                var s = new Array1D<double>(k);
+                var u = new Array2D<DoubleComplex>(m, jobz == 'A' ? m : k);
+                var vt = new Array2D<DoubleComplex>(jobz == 'A' ? n : k, n);
+                var work = new Array1D<DoubleComplex>(1);
+                var rwork = new Array1D<double>(k * System.Math.Max(5 * k + 7, 2 * System.Math.Max(m, n) + 2 * k + 1));
+                RQ.Zgesdd(jobz, m, n, a, s, u, vt, work, -1, rwork, new Array1D<int>(8 * k), out int info);
+                int lwork = (int)work[0].Re;
+                RQ.Zgesdd(jobz, m, n, a, s, u, vt, new Array1D<DoubleComplex>(lwork), lwork, rwork, new Array1D<int>(8 * k), out info);
+                Assert.Equal(0, info);
+                for (int i = 0; i < m; i++)
+                    for (int j = 0; j < n; j++)
+                    {
+                        DoubleComplex usv = DoubleComplex.Zero;
+                        for (int l = 0; l < k; l++) usv += u[i, l] * s[l] * vt[l, j];
+                        Assert.True(DoubleComplex.Abs(usv - av[i, j]) < 1e-10);
+                    }
+            }
+        }
+    
+        [Fact]
+        public void TransposedTriangularVectorProductsUseTheWholeTriangle()
+        {
+            var ops = new ManagedDoubleLinearAlgebraOperations();
+            int n = 4;
+            var a = new Array2D<double>(n, n);
+            for (int i = 0; i < n; i++)
+                for (int j = 0; j < n; j++)
+                    a[i, j] = 1 + i + 2 * j;
+            foreach (var tri in new[] { MatrixTriangle.Lower, MatrixTriangle.Upper })
+                foreach (var diag in new[] { MatrixDiagonal.UnitDiagonal, MatrixDiagonal.NonUnitDiagonal })
+                {
+                    var x = new Array1D<double>(new double[] { 1, -1, 2, 3 });
+                    ops.TriangularMultiplyInPlace(tri, TransposeOperation.Transpose, diag, n, a, x);
+                    double[] x0 = { 1, -1, 2, 3 };
+                    for (int j = 0; j < n; j++)
+                    {
+                        double s = 0;
+                        for (int i = 0; i < n; i++)
+                        {
+                            bool stored = tri == MatrixTriangle.Lower ? i > j : i < j;
+                            double aij = i == j ? (diag == MatrixDiagonal.UnitDiagonal ? 1 : a[i, j]) : stored ? a[i, j] : 0;
+                            s += aij * x0[i];
+                        }
+                        Assert.Equal(s, x[j], 12);
+                    }
+                }
+        }
+    }
+}
