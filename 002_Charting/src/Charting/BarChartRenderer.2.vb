@@ -333,7 +333,7 @@ Namespace Charting
                             Select Case BarS.BarS.BarOrDot
                                 Case BRAVATRO.Enums._BarOrDot.Bar
                                     If BarS.BarS.ShowFill <> 0 Then
-                                        LineRenderer.DrawFilledBars(BarS.Meta.Rotated, UseSubG1, BarS.BarS.FillGroups, BarSt, BarEd, LineY2, BarLoc, BarS.Meta, g)
+                                        LineRenderer.FillBar(BarS.Meta.Rotated, UseSubG1, BarS.BarS.FillGroups, BarSt, BarEd, LineY2, BarLoc, BarS.Meta, g)
                                     End If
                                 Case BRAVATRO.Enums._BarOrDot.Dot
                                     If (BarS.BarS.ShowSymbol <> 0) Then
@@ -409,7 +409,7 @@ Namespace Charting
                                             UseColor = 2
                                         End If
                                     End If
-                                    Call LineRenderer.DrawBorderLines(BarS.Meta.Rotated, UseSubG1, BarSt, BarEd, LineY2, BarLoc, UseColor, BarS.BarS.Border.Line, BarS.BarS.FillGroups, BarS.Meta, g)
+                                    Call LineRenderer.DrawBarBorder(BarS.Meta.Rotated, UseSubG1, BarSt, BarEd, LineY2, BarLoc, UseColor, BarS.BarS.Border.Line, BarS.BarS.FillGroups, BarS.Meta, g)
                                 Case BRAVATRO.Enums._BarOrDot.Dot
                                     If (BarS.BarS.ShowLine <> 0) Then
                                         Call LineRenderer.DrawPlotLine(BarS.Meta.Rotated, BarS.Meta.VertDirection, UseSubG1, BarLabelLoc, LineY2, BarLabelLoc, BarLoc, BarS.BarS.Line.Line, LineRenderer.ToFillGroups(BarS.BarS.SymGroups), BarS.Meta, g)
@@ -441,9 +441,9 @@ Namespace Charting
                         If (m > 0) Then
                             ReDim Preserve PlotArray(m)
                             If (BarS.BarS.BarOrDot = BRAVATRO.Enums._BarOrDot.Bar) Then
-                                Call LineRenderer.G_ConnectVal(0, UseSubG1, BarS.BarS.ConnectWithinMeans.Line, BarS.BarS.FillGroups, m, PlotArray, CoordinatesType, BarS.Meta, g)
+                                Call LineRenderer.DrawConnectLine(0, UseSubG1, BarS.BarS.ConnectWithinMeans.Line, BarS.BarS.FillGroups, m, PlotArray, CoordinatesType, BarS.Meta, g)
                             Else
-                                Call LineRenderer.G_ConnectVal(0, UseSubG1, BarS.BarS.ConnectWithinMeans.Line, BarS.BarS.SymGroups, m, PlotArray, CoordinatesType, BarS.Meta, g)
+                                Call LineRenderer.DrawConnectLine(0, UseSubG1, BarS.BarS.ConnectWithinMeans.Line, BarS.BarS.SymGroups, m, PlotArray, CoordinatesType, BarS.Meta, g)
                             End If
                         End If
                     Next
@@ -463,9 +463,9 @@ Namespace Charting
                         If (m > 0) Then
                             ReDim Preserve PlotArray(m)
                             If (BarS.BarS.BarOrDot = BRAVATRO.Enums._BarOrDot.Bar) Then
-                                Call LineRenderer.G_ConnectVal(0, UseSubG11, BarS.BarS.ConnectBetweenMeans.Line, BarS.BarS.FillGroups, m, PlotArray, CoordinatesType2, BarS.Meta, g)
+                                Call LineRenderer.DrawConnectLine(0, UseSubG11, BarS.BarS.ConnectBetweenMeans.Line, BarS.BarS.FillGroups, m, PlotArray, CoordinatesType2, BarS.Meta, g)
                             Else
-                                Call LineRenderer.G_ConnectVal(0, UseSubG11, BarS.BarS.ConnectBetweenMeans.Line, BarS.BarS.SymGroups, m, PlotArray, CoordinatesType2, BarS.Meta, g)
+                                Call LineRenderer.DrawConnectLine(0, UseSubG11, BarS.BarS.ConnectBetweenMeans.Line, BarS.BarS.SymGroups, m, PlotArray, CoordinatesType2, BarS.Meta, g)
                             End If
                         End If
                     Next

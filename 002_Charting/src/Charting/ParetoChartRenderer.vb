@@ -65,7 +65,7 @@ Friend Module ParetoChartRenderer
 
         chart.MFName = source.SPL.MetaFileName
         chart.Meta.SetOrientation(chart.PD.Orientation)
-        chart.PD.ApplyDefaults()
+        chart.PD.Reset()
 
         ' These position indices stay fixed for both orientations: 0 low vertical, 1 high
         ' vertical, 2 high horizontal, 3 low horizontal. The role indices in Meta (HiGrp, LoNum
