@@ -164,9 +164,9 @@ Namespace Charting
                     End If
                     i = BarS.BD.iGroup(GrpNum, SubGrpNum)
                     'Draw each bar, each subgroup
-                    UseSubG2 = LineRenderer.DoAction(i, 100)
-                    UseSubG11 = LineRenderer.DoAction(GrpNum, 100)
-                    UseSubG1 = LineRenderer.DoAction(SubGrpNum, 100)
+                    UseSubG2 = MathHelper.WrapIndex(i, 100)
+                    UseSubG11 = MathHelper.WrapIndex(GrpNum, 100)
+                    UseSubG1 = MathHelper.WrapIndex(SubGrpNum, 100)
                     ' With a single factor, colour follows the group rather than the subgroup.
                     If (BarS.NumFactors = 1) Then UseSubG1 = UseSubG11
 
@@ -340,7 +340,7 @@ Namespace Charting
                                         If (Block2) Then
                                             XPtr = BarLabelLoc
                                             YPtr = BarLoc
-                                            Call LineRenderer.G_Symbol(UseSubG1, BarS.BarS.SymGroups, BarS.BarS.FillGroups, XPtr, YPtr, BarS.Meta, g)
+                                            Call LineRenderer.DrawSymbol(UseSubG1, BarS.BarS.SymGroups, BarS.BarS.FillGroups, XPtr, YPtr, BarS.Meta, g)
                                         End If
                                     End If
                             End Select
@@ -530,11 +530,11 @@ Namespace Charting
                     If (BarS.BarS.ShowSymbol <> 0) Then
                         If (Block1) Then
                             If BarS.NumFactors = 1 Then
-                                UseSubG1 = LineRenderer.DoAction(GrpNum, 100)
+                                UseSubG1 = MathHelper.WrapIndex(GrpNum, 100)
                             Else
-                                UseSubG1 = LineRenderer.DoAction(SubGrpNum, 100)
+                                UseSubG1 = MathHelper.WrapIndex(SubGrpNum, 100)
                             End If
-                            Call LineRenderer.G_Symbol(UseSubG1, BarS.BarS.SymGroups, BarS.BarS.FillGroups, PlotX, PlotY, BarS.Meta, g)
+                            Call LineRenderer.DrawSymbol(UseSubG1, BarS.BarS.SymGroups, BarS.BarS.FillGroups, PlotX, PlotY, BarS.Meta, g)
                         End If
 
                     End If
