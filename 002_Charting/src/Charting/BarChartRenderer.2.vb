@@ -365,7 +365,7 @@ Namespace Charting
                                     Else
                                         BarS.DataLabelFormat.NumDecimals = BarS.DataLabelFormat.NumCustomDecimals
                                     End If
-                                    BarS.DataLabelFormat.FormatString()
+                                    BarS.DataLabelFormat.BuildFormatStrings()
                                     BarS.DataLabel.Text = Format(YV, BarS.DataLabelFormat.OutNumberFormatString)
 
                                     If (Block1) Then

@@ -544,19 +544,19 @@ Partial Module BarChartRenderer
             ' This must come last, since every AxisLineLoc is final only here. Each axis passes
             ' its own line first and the opposite line second. Left and right use the Intercept
             ' and Slope at .Meta.iX, and top and bottom use those at .Meta.iY.
-            .Meta.AxisExactLoc(o) = AxisGeometry.GetCrossesAxis(.Axis(sIndex).CrossesAxis, _
+            .Meta.AxisExactLoc(o) = AxisGeometry.AxisLineLoc(.Axis(sIndex).CrossesAxis, _
                     .Axis(sIndex).ScaleOpposite, .Axis(sIndex).LogBaseIdOpposite, .Meta.AxisLineLoc(o), _
                     .Meta.AxisLineLoc(c), .Meta.Intercept(.Meta.iX), .Meta.Slope(.Meta.iX))
 
-            .Meta.AxisExactLoc(c) = AxisGeometry.GetCrossesAxis(.Axis(j).CrossesAxis, _
+            .Meta.AxisExactLoc(c) = AxisGeometry.AxisLineLoc(.Axis(j).CrossesAxis, _
                     .Axis(j).ScaleOpposite, .Axis(j).LogBaseIdOpposite, .Meta.AxisLineLoc(c), _
                     .Meta.AxisLineLoc(o), .Meta.Intercept(.Meta.iX), .Meta.Slope(.Meta.iX))
 
-            .Meta.AxisExactLoc(iY) = AxisGeometry.GetCrossesAxis(.Axis(L).CrossesAxis, _
+            .Meta.AxisExactLoc(iY) = AxisGeometry.AxisLineLoc(.Axis(L).CrossesAxis, _
                     .Axis(L).ScaleOpposite, .Axis(L).LogBaseIdOpposite, .Meta.AxisLineLoc(iY), _
                     .Meta.AxisLineLoc(iX), .Meta.Intercept(.Meta.iY), .Meta.Slope(.Meta.iY))
 
-            .Meta.AxisExactLoc(iX) = AxisGeometry.GetCrossesAxis(.Axis(W).CrossesAxis, _
+            .Meta.AxisExactLoc(iX) = AxisGeometry.AxisLineLoc(.Axis(W).CrossesAxis, _
                     .Axis(W).ScaleOpposite, .Axis(W).LogBaseIdOpposite, .Meta.AxisLineLoc(iX), _
                     .Meta.AxisLineLoc(iY), .Meta.Intercept(.Meta.iY), .Meta.Slope(.Meta.iY))
         End With

@@ -119,7 +119,7 @@ Namespace Charting
                     Case 1 ' Lines
                         LegendLayout.DrawVerticalLabels(d, Chart.NumLines, Chart.Legend, Chart.ExtraLines, Chart.Line, g)
                     Case 2 ' Extra symbols
-                        LegendLayout.DrawSymbolLabels(d, Chart.Legend, Chart.ExtraSymbols, g)
+                        LegendLayout.DrawExtraSymbolEntries(d, Chart.Legend, Chart.ExtraSymbols, g)
                 End Select
             Next i
 
@@ -171,7 +171,7 @@ Namespace Charting
                                     .BorderWidth = tLine.Style.Width
                                     .BorderColorTransparency = tLine.Transparency
                                     .Fill = DirectCast(tFill.Clone, ChartStructures.FillStructure)
-                                    .FillTransparency = CInt(ChartHelpers.chGetFillTransparency(count, BFG))
+                                    .FillTransparency = LineRenderer.ResolveFormat(count, BFG).Transparency
                                 End With
 
                             Else
@@ -196,7 +196,7 @@ Namespace Charting
 
                                         If IsBar = BRAVATRO.Enums._BarOrDot.Bar Then
                                             temp.Color = ChartAxisHelpers.GetFillArgb(tFill)
-                                            temp.Transparency = CInt(ChartHelpers.chGetFillTransparency(count, BFG))
+                                            temp.Transparency = LineRenderer.ResolveFormat(count, BFG).Transparency
                                         Else
                                             temp.Color = ChartAxisHelpers.GetFillArgb(sym.Fill)
                                             temp.Transparency = sym.FillTransparency
@@ -210,9 +210,9 @@ Namespace Charting
                                 temp = DirectCast(.TxT.Clone, ChartStructures.TextLineStructure)
                             End If
                             If (.CustomLayout = 0) Then
-                                ChartAxisHelpers.cChkPositionPlusAttributes(Legend.GLab(0).TxT, temp)
+                                ChartAxisHelpers.CopyTextLayout(Legend.GLab(0).TxT, temp)
                             Else
-                                ChartAxisHelpers.cChkPositionPlusAttributes(.TxT, temp)
+                                ChartAxisHelpers.CopyTextLayout(.TxT, temp)
 
 
                             End If

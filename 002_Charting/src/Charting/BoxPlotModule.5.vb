@@ -219,9 +219,9 @@ Partial Module BoxPlotModule
                     End If
 
                     If .CustomLayout = 0 Then
-                        Call ChartAxisHelpers.SetLinkText(Legend.VLab(0).TxT, ltitle)
+                        Call ChartAxisHelpers.CopyTextLayout(Legend.VLab(0).TxT, ltitle)
                     Else
-                        Call ChartAxisHelpers.SetLinkText(.TxT, ltitle)
+                        Call ChartAxisHelpers.CopyTextLayout(.TxT, ltitle)
                     End If
 
                     ' BeginX is reused here only as the layout-type index. Its real value is set

@@ -44,9 +44,9 @@ Partial Module BoxPlotModule
                         textLine = CType(.TxT.Clone(), ChartStructures.TextLineStructure)
                     End If
                     If .CustomLayout = 0 Then
-                        ChartAxisHelpers.ApplyLayout(plot.Legend.SLab(0).TxT, textLine)
+                        ChartAxisHelpers.CopyTextLayout(plot.Legend.SLab(0).TxT, textLine)
                     Else
-                        ChartAxisHelpers.ApplyLayout(.TxT, textLine)
+                        ChartAxisHelpers.CopyTextLayout(.TxT, textLine)
                     End If
 
                     layoutType = textLine.LayType
@@ -307,9 +307,9 @@ Partial Module BoxPlotModule
                         textLine = CType(.TxT.Clone(), ChartStructures.TextLineStructure)
                     End If
                     If .CustomLayout = 0 Then
-                        ChartAxisHelpers.ApplyLayout(legend.GLab(0).TxT, textLine)
+                        ChartAxisHelpers.CopyTextLayout(legend.GLab(0).TxT, textLine)
                     Else
-                        ChartAxisHelpers.ApplyLayout(.TxT, textLine)
+                        ChartAxisHelpers.CopyTextLayout(.TxT, textLine)
                     End If
                     textLine.VertAlign(textLine.LayType) = 0
                     If .CustomLabel = 0 Then

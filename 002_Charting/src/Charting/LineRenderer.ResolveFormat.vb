@@ -25,5 +25,11 @@ Partial Module LineRenderer
         Return GetFillFormat(fillGroups, firstLines, secondLines, thirdLines)
     End Function
 
+    ''' <summary>The line format of group groupIndex, its fill from the fill groups (see the overload without a group).</summary>
+    Friend Function GetLineFormat(ByVal groupIndex As Integer, ByVal lineGroups As ChartStructures.LineGroupsStructure, ByVal fillSource As ChartStructures.FillGroupsStructure) As ChartStructures.LineStructure
+        lineGroups.Grp = groupIndex
+        Return GetLineFormat(lineGroups, fillSource)
+    End Function
+
 End Module
 End Namespace
