@@ -236,7 +236,7 @@ Partial Friend Module BarChartRenderer
                 I = I + 1
                 Labs.ParseFourTitles(DataString(I))
                 'Legend
-                LegendCount = StorageHelper.Clamp(NumFactors, 3, 2)
+                LegendCount = StorageHelper.SelectByFactorCount(NumFactors, 3, 2)
                 I = I + 1
                 Legend.Initialize(LegendCount, DataString(I), 17)
                 'Meta

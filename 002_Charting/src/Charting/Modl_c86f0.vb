@@ -127,7 +127,7 @@ Partial Public Structure BarChartStructure
 			Legend.Frame.Initialize(_ObjectNumType.One, _LineDirection.Diagonal, 1, Color.Blue)
 			Legend.FrameAddEnds.Initialize(0)
 			' The default legend title depends on NumFactors, which must already be set.
-			sTitle = StorageHelper.DefaultGroupLabelsTrim(NumFactors, StringTable2.GetText(531658), StringTable2.GetText(531665))
+			sTitle = StorageHelper.SelectByFactorCount(NumFactors, StringTable2.GetText(531658), StringTable2.GetText(531665))
 			Legend.Label.InitializeLegendLabel(1, sTitle)
 			Legend.Label.SetFontPtr(5)
 			Legend.Label2.InitializeLegendLabel(0, StringTable2.GetText(24828))
