@@ -229,7 +229,7 @@ Partial Module BoxPlotModule
             Dim Ctr As Integer
 
             Ctr = 0
-            TempD = TempDelim
+            TempD = ReportSettings.cPasteMark
 
             Temp = Version.ToString
             Temp = Temp & TempD & NumFactors.ToString
