@@ -13,7 +13,7 @@ Partial Module BoxPlotModule
 
             V(0) = StringTable2.GetText(2624)
             b = V
-            Ptr = LineParser.ParseFields(SD2, C2, b)
+            Ptr = LineParser.ParseFields(SD2, ReportSettings.ChDel, b)
             ' Fewer than eleven fields means the text is unusable, so the structure falls back to
             ' defaults and nothing below runs. The total field count still depends on NumLines and
             ' NumOrder, which are read later.
@@ -110,9 +110,9 @@ Partial Module BoxPlotModule
 
             Ptr = 0
 
-            ' Fields are joined with C2, the same delimiter LoadFromText splits on. Version goes
+            ' Fields are joined with ChDel (PlotData's own text uses ChDel2), the same delimiter LoadFromText splits on. Version goes
             ' first, and the field order is fixed by LoadFromText.
-            d = C2
+            d = ReportSettings.ChDel
             ST = Version.ToString
             ST = ST & d & NumItems.ToString
             ST = ST & d & NumLines.ToString
