@@ -17,6 +17,9 @@ namespace Extreme.Statistics
         /// <summary>The data frame the model's variables come from, if it was built from one.</summary>
         protected IDataFrame dataFrame;
 
+        /// <summary>Which columns of <see cref="dataFrame"/> the model reads, if it was built from one.</summary>
+        internal CW YF;
+
         /// <summary>
         /// Initializes a model that takes at most the given numbers of dependent and independent
         /// variables.
@@ -56,6 +59,12 @@ namespace Extreme.Statistics
             computed = true;
         }
 
+        /// <summary>Marks the model as not computed, after a change of its settings.</summary>
+        protected void ResetComputation()
+        {
+            computed = false;
+        }
+
         /// <summary>Does the work of fitting the model.</summary>
         protected abstract void ComputeModel();
 
@@ -63,6 +72,25 @@ namespace Extreme.Statistics
         public virtual string Summarize(SummaryOptions options)
         {
             return ToString();
+        }
+
+        /// <summary>
+        /// Whether <paramref name="other"/> is nested in this model: the same dependent variables,
+        /// and each of its independent variables is one of this model's.
+        /// </summary>
+        protected bool Contains(Model other)
+        {
+            if (other == null)
+                throw new ArgumentNullException("other");
+            if (other.dependentVariables.Count != dependentVariables.Count)
+                return false;
+            for (int i = 0; i < dependentVariables.Count; i++)
+                if (!ReferenceEquals(other.dependentVariables[i], dependentVariables[i]))
+                    return false;
+            foreach (var variable in other.independentVariables)
+                if (!independentVariables.Contains(variable))
+                    return false;
+            return true;
         }
 
         /// <summary>The exception for a result asked of a model that has not been computed.</summary>
