@@ -37,7 +37,7 @@ If d.LineValLabs.Format.DecimalsAuto Then
 Else
     d.LineValLabs.Format.NumDecimals = d.LineValLabs.Format.NumCustomDecimals
 End If
-d.LineValLabs.Format.BuildFormatString()
+d.LineValLabs.Format.BuildFormatStrings()
 
 ' Reset before the loop so these end as the maximum over every label measured.
 d.LineValLabs.MaxTextWidth = 0
@@ -303,7 +303,7 @@ End Sub
 
     End Sub
 
-    Private Sub DrawLineGroups(ByRef d As QCPlotLineDataType, ByRef e As QCPlotLineType, ByRef g As ChartStructures.MetaType, ByRef i As System.Drawing.Graphics)
+    Private Sub DrawLineGroups(ByRef d As QCPlotLineDataType, ByRef e As ChartStructures.LinePlotLineType, ByRef g As ChartStructures.MetaType, ByRef i As System.Drawing.Graphics)
         Dim m() As Double, n() As Double
         Try
 
@@ -354,7 +354,7 @@ End Sub
         End Try
     End Sub
 
-    Private Sub DrawBandLines(ByRef d As QCPlotLineDataType, ByRef e As QCPlotLineType, ByRef g As ChartStructures.MetaType, ByRef i As System.Drawing.Graphics, Optional ByVal j As Boolean = true)
+    Private Sub DrawBandLines(ByRef d As QCPlotLineDataType, ByRef e As ChartStructures.LinePlotLineType, ByRef g As ChartStructures.MetaType, ByRef i As System.Drawing.Graphics, Optional ByVal j As Boolean = true)
         Dim s() As Double, n() As Double, y() As Double, o() As Double
         Try
 
@@ -414,7 +414,7 @@ End Sub
         End Try
     End Sub
 
-    Private Sub DrawFillGroups(ByRef d As QCPlotLineDataType, ByRef e As QCPlotLineType, ByRef g As ChartStructures.MetaType, ByRef i As System.Drawing.Graphics)
+    Private Sub DrawFillGroups(ByRef d As QCPlotLineDataType, ByRef e As ChartStructures.LinePlotLineType, ByRef g As ChartStructures.MetaType, ByRef i As System.Drawing.Graphics)
         Dim m() As Double, n() As Double
         Try
             For j = 1 To d.NumGroups
@@ -441,7 +441,7 @@ End Sub
                     ReDim Preserve m(r)
                     ReDim Preserve n(r)
 
-                    Dim s As ChartStructures.FillFormatStructure = LineRenderer.GetFillFormat(j, e.PlotLineShade)
+                    Dim s As ChartStructures.FillFormatStructure = LineRenderer.ResolveFormat(j, e.PlotLineShade)
 
                     LineRenderer.ClipPolygonToAxis(e.PlotLineShade.FillDirection, r, m, n, s, g, i)
 

@@ -6,7 +6,7 @@ Namespace Charting
 Partial Module AxisLayoutModule
 
     Private Sub DrawPlotLines(ByRef LineDataIN As QCPlotLineDataType,
-                              ByRef LineType As QCPlotLineType,
+                              ByRef LineType As ChartStructures.LinePlotLineType,
                               ByRef AxisDefs As ChartStructures.MetaType,
                               ByRef GObj As System.Drawing.Graphics)
 
@@ -61,7 +61,7 @@ Partial Module AxisLayoutModule
 
                     ' The fill is chosen by group index, so each group's band can be shaded
                     ' differently.
-                    FillFormat = LineRenderer.GetFillFormat(Group, LineType.PlotLineShade)
+                    FillFormat = LineRenderer.ResolveFormat(Group, LineType.PlotLineShade)
                     LineRenderer.DrawBand(nUpperPoints, nLowerPoints,
                                           XUpper, YUpper, XLower, YLower,
                                           FillFormat, AxisDefs, GObj)
@@ -82,7 +82,7 @@ Partial Module AxisLayoutModule
 
     Private Sub DrawFillBetween(ByRef TopLineDataIN As QCPlotLineDataType,
                            ByRef BotLineDataIN As QCPlotLineDataType,
-                           ByRef LineType As QCPlotLineType,
+                           ByRef LineType As ChartStructures.LinePlotLineType,
                            ByRef AxisDefs As ChartStructures.MetaType,
                            ByRef GObj As System.Drawing.Graphics)
 
@@ -178,7 +178,7 @@ Partial Module AxisLayoutModule
                         ReDim Preserve XLower(nLowerPoints)
                         ReDim Preserve YLower(nLowerPoints)
 
-                        FillFormat = LineRenderer.GetFillFormat(Group, LineType.PlotLineShade)
+                        FillFormat = LineRenderer.ResolveFormat(Group, LineType.PlotLineShade)
 
                         LineRenderer.DrawBand(nUpperPoints, nLowerPoints,
                                              XUpper, YUpper, XLower, YLower,

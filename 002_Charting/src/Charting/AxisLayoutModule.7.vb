@@ -86,7 +86,7 @@ Partial Module AxisLayoutModule
             If (Not PlotLines Is Nothing) Then
                 ReDim Temp.PlotLines(PlotLines.GetUpperBound(0))
                 For I = 0 To PlotLines.GetUpperBound(0)
-                    Temp.PlotLines(I) = CType(PlotLines(I).Clone, QCPlotLineType)
+                    Temp.PlotLines(I) = CType(PlotLines(I).Clone, ChartStructures.LinePlotLineType)
                 Next I
             End If
             Temp.InControlSymbol = CType(InControlSymbol.Clone, ChartStructures.SymbolStructure)
@@ -199,7 +199,7 @@ Partial Module AxisLayoutModule
             SetDefaults()
             ' The loop reads Order up to index NumOrder inclusive. With NumOrder = 3 it visits z =
             ' 0, 1, 2, 3.
-            For z As OrderType = 0 To NumOrder
+            For z As Integer = 0 To NumOrder
                 Dim Change As Boolean = False
                 Select Case Me.Order(z)
                     Case 11

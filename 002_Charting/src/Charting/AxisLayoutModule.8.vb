@@ -25,11 +25,11 @@ Partial Module AxisLayoutModule
             ShowMeanSymbols = _YesNo.Yes
             ' In-control and out-of-control points use the same shape, so color is the only thing
             ' that tells them apart.
-            LineRenderer.SetSymbol(InControlSymbol, _SymbolShapes.UpTriangle, Color.Green)
+            LineRenderer.InitializeSymbol(InControlSymbol, _SymbolShapes.UpTriangle, Color.Green)
 
             'Out of Control symbol
 
-            LineRenderer.SetSymbol(OutofControlSymbol, _SymbolShapes.UpTriangle, Color.Red)
+            LineRenderer.InitializeSymbol(OutofControlSymbol, _SymbolShapes.UpTriangle, Color.Red)
 
             ' Raw data symbols start hidden. RawDataSymbol is still styled below, so switching
             ' them on needs no further setup.
@@ -37,14 +37,14 @@ Partial Module AxisLayoutModule
 
             'Raw Data Symbols
 
-            LineRenderer.SetSymbol(RawDataSymbol, _SymbolShapes.FilledSquare, 35, Color.Black)
+            LineRenderer.InitializeSymbol(RawDataSymbol, _SymbolShapes.FilledSquare, 35, Color.Black)
 
             'Line Value Labels
 
             LineValLabs.Active = _YesNo.Yes
 
             LineValLabs.RefType = 0
-            LineValLabs.Format.Initialize(0)
+            LineValLabs.Format.ResetDefaults(0)
 
             'Number of Custom Groups
             LineValLabs.NumRefVals = 0
@@ -153,12 +153,12 @@ Partial Module AxisLayoutModule
             ReDim GridLine2(1)
             ReDim GridLineStage(1)
 
-            Legend.Clear()
+            Legend.Initialize()
             Labs.Clear()
 
-            InitializePicture(PD)
+            InitPlotData(PD)
 
-            Meta.Clear()
+            Meta.Initialize()
 
             'Reference Values
             '   Custom Reference Type
@@ -605,7 +605,7 @@ Partial Module AxisLayoutModule
                     .SetCaption(1, "")
                     .ResetLayout(4)
                 End With
-                .Ref.Format.Initialize(YNumFormat)
+                .Ref.Format.ResetDefaults(YNumFormat)
                 .Ref.Characters = 8
                 ' Must stay in step with the ReDim below: NumRefs = 0 leaves exactly slot 0, which
                 ' is then zeroed and blanked.
@@ -651,7 +651,7 @@ Partial Module AxisLayoutModule
                 End With
                 ' The right axis reference uses XNumFormat, while the bottom axis above uses
                 ' YNumFormat.
-                .Ref.Format.Initialize(XNumFormat)
+                .Ref.Format.ResetDefaults(XNumFormat)
                 .Ref.Characters = 8
                 .Ref.NumRefs = 0
                 'Zero indicates 'No Holding Button' in dialog

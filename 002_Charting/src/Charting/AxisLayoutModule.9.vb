@@ -21,18 +21,18 @@ Partial Friend Module AxisLayoutModule
                 ApplyDefaults()
                 Exit Sub
             End If
-            Call Init()
+            Call ApplyDefaults()
 
             Dim I As Integer = 0
 
-            ChartHelpers.InitAxes(3, Axis)
+            ChartHelpers.InitializeAxes(3, Axis)
             ' Each grid-line array holds two entries, 0 and 1. Only GridLineStage(0) is ever
             ' stored in the text.
             ReDim GridLine1(1), GridLine2(1), GridLineStage(1)
-            Legend.Init()
+            Legend.Initialize()
             Labs.Init()
             InitPlotData(PD)
-            Meta.Init()
+            Meta.Initialize()
 
             I += 1
             Version = CInt(ColorConversion.ToDouble2(s(I)))
@@ -88,7 +88,7 @@ Partial Friend Module AxisLayoutModule
                 I += 1
                 Order(J) = CInt(ColorConversion.ToDouble2(s(I)))
             Next
-            NullSubOrders()
+            SetSubOrder()
             I += 1
             ' The whole plot-data record sits in this one field and is split again on
             ' DataDelimiter. DataDelimiter must therefore differ from PlotDelimiter, or this field
@@ -123,7 +123,7 @@ Partial Friend Module AxisLayoutModule
                     .PlotLine.Parse(s(I))
 
                     I += 1
-                    .PlotLineShade.Parse(s(I))
+                    .PlotLineShade.ParseText(s(I))
 
 
                 End With

@@ -22,8 +22,8 @@ Partial Module AxisLayoutModule
         Dim rawLine As LineLabelKind, bandLine As LineLabelKind
         Dim commentIndex As Integer, commentNo As Integer, restoreIndex As Integer
         Dim plotData() As QCPlotLineDataType
-        Call plot.Initialize()
-        Call InitMeta(plot.Meta, plot.PD)
+        Call plot.SetDefaults()
+        Call plot.Meta.SetOrientation(plot.PD.Orientation)
         plot.PD.NumGroups = plotIn.SPL.NumGroups
         If FileHelpers.TextLength(plotIn.SPL.MetaFileName) Then
             Call FileHelpers.DeleteFile(plotIn.SPL.MetaFileName)
@@ -295,13 +295,13 @@ Partial Module AxisLayoutModule
                 ' Rescaling waits until the final axis ranges are known and happens only for
                 ' separate axes.
                 If separateAxes Then Call RescaleLineData(plot, plotData)
-                Call LineRenderer.ApplyAxisLabelFormats(plot.Axis, plotIn.SPL.Labels)
+                Call LineRenderer.InitAxisLabels(plot.Axis, plotIn.SPL.Labels)
                 plot.LineValLabs.Format.VarDataType = plotIn.SPL.Labels.YVarDataType
                 '11.WRITE AXIS LABELS AND TICK LABELS.
-                Call LineRenderer.MeasureAxisLabels(plot.Axis(0), Grf, 0)
-                Call LineRenderer.MeasureAxisLabels(plot.Axis(1), Grf, 0)
-                Call LineRenderer.MeasureAxisLabels(plot.Axis(3), Grf, 0)
-                Call LineRenderer.MeasureAxisLabels(plot.Axis(2), Grf, 0)
+                Call LineRenderer.FindAxisOrigin(plot.Axis(0), Grf, 0)
+                Call LineRenderer.FindAxisOrigin(plot.Axis(1), Grf, 0)
+                Call LineRenderer.FindAxisOrigin(plot.Axis(3), Grf, 0)
+                Call LineRenderer.FindAxisOrigin(plot.Axis(2), Grf, 0)
                 If plot.XDisplayIndexes Then
                     Call MeasureRefLabels(plot.Axis(3), plotData(1), Grf, labelIndex)
                     Call MeasureRefLabels(plot.Axis(2), plotData(1), Grf, labelIndex)
@@ -310,7 +310,7 @@ Partial Module AxisLayoutModule
                 ' receive GridLineStage(0).
                 plot.GridLineStage(0).Txt = plotIn.StageString
                 '14.SHOW EXTRA LINES AND BACKGROUND FILL.
-                Call AxisRangeCalculator.AddGridExtraLines(plot.NumExtraLines, plot.ExtraLines, plot.ExtraLineAddEnds, plot.GridLine1(0), plot.GridLine2(0), plot.GridLineStage(0), plot.GridLine1(1), plot.GridLine2(1))
+                Call AxisRangeCalculator.InitExtraLines(plot.NumExtraLines, plot.ExtraLines, plot.ExtraLineAddEnds, plot.GridLine1(0), plot.GridLine2(0), plot.GridLineStage(0), plot.GridLine1(1), plot.GridLine2(1))
                 'SHOW LEGEND IF THE LINE TYPES ARE PRESENT.
                 If plot.ActiveLines.Contains(1) Then
                     If plot.ShowMeanSymbols Then
@@ -358,10 +358,10 @@ Partial Module AxisLayoutModule
                 ' and the axis locations.
                 Call ArrangePlotMargins(plot, Grf)
                 If plot.PD.ShowBackgroundFill Then
-                    Call LineRenderer.FillArea(plot.PD.BackgroundTransparency, plot.PD.BackgroundFill, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, Grf)
+                    Call LineRenderer.FillLegendArea(plot.PD.BackgroundTransparency, plot.PD.BackgroundFill, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, Grf)
                 End If
                 If plot.PD.ShowBackgroundFrame Then
-                    Call LineRenderer.DrawFrame(plot.PD.BackgroundFrame, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, Grf)
+                    Call LineRenderer.DrawLegendFrame(plot.PD.BackgroundFrame, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, Grf)
                 End If
                 ' The interior fill is the axis box widened by the extensions. Example:
                 ' AxisLoc(0)=100 and iExtend(0)=5 give fillX1=95. Vertically, iExtend(3) widens
@@ -371,7 +371,7 @@ Partial Module AxisLayoutModule
                 fillY1 = plot.Meta.AxisLoc(2) - plot.Meta.iExtend(3)
                 fillY2 = plot.Meta.AxisLoc(3) + plot.Meta.iExtend(2)
                 If plot.PD.ShowInteriorFill Then
-                    Call LineRenderer.FillArea(plot.PD.InteriorTransparency, plot.PD.InteriorFill, fillX1, fillX2, fillY1, fillY2, Grf)
+                    Call LineRenderer.FillLegendArea(plot.PD.InteriorTransparency, plot.PD.InteriorFill, fillX1, fillX2, fillY1, fillY2, Grf)
                 End If
                 '17.READ MIN AND MAX AXIS VARIABLES AND THEN COMPUTE THE MIN AND MAX
                 'AXIS VALUES IN PLOTTING UNITS. FILL THE PARAMETER ARRAYS WITH AXIS
@@ -390,10 +390,10 @@ Partial Module AxisLayoutModule
                 plot.Axis(1).Slope = plot.Meta.Slope(plot.Meta.iY)
                 If worker.CancellationPending Then Exit Sub
                 '18.START CHART IF NO SHARED AXES ARE USED.
-                Call LineRenderer.DrawAxisElement(-1, plot.Axis(0), plot.Meta, Grf)
-                Call LineRenderer.DrawAxisElement(-1, plot.Axis(1), plot.Meta, Grf)
-                Call LineRenderer.DrawAxisElement(-1, plot.Axis(2), plot.Meta, Grf)
-                Call LineRenderer.DrawAxisElement(-1, plot.Axis(3), plot.Meta, Grf)
+                Call LineRenderer.DrawAxisPart(-1, plot.Axis(0), plot.Meta, Grf)
+                Call LineRenderer.DrawAxisPart(-1, plot.Axis(1), plot.Meta, Grf)
+                Call LineRenderer.DrawAxisPart(-1, plot.Axis(2), plot.Meta, Grf)
+                Call LineRenderer.DrawAxisPart(-1, plot.Axis(3), plot.Meta, Grf)
                 '19.DRAW NECESSARY CHART ELEMENT.
                 For orderIndex = 0 To plot.NumOrderDisplayed
                     ' Cancellation is checked before every element.
@@ -414,32 +414,32 @@ Partial Module AxisLayoutModule
                             End If
                         Case 4 'AXIS LINES.
                             If plot.Axis(2).Line.Active = 1 Then
-                                Call LineRenderer.DrawAxisElement(4, plot.Axis(2), plot.Meta, Grf)
+                                Call LineRenderer.DrawAxisPart(4, plot.Axis(2), plot.Meta, Grf)
                             End If
                             If plot.Axis(3).Line.Active = 1 Then
-                                Call LineRenderer.DrawAxisElement(4, plot.Axis(3), plot.Meta, Grf)
+                                Call LineRenderer.DrawAxisPart(4, plot.Axis(3), plot.Meta, Grf)
                             End If
                         Case 6 'TICKS.
                             'TRANSFER MAJOR AND MINOR TICK LINES TO METAFILE.
                             xTicks = False
                             If plot.Axis(2).TickMajor.Active Then xTicks = True
                             If plot.Axis(2).TickMinor.Active Then xTicks = True
-                            If xTicks Then Call LineRenderer.DrawAxisElement(6, plot.Axis(2), plot.Meta, Grf)
+                            If xTicks Then Call LineRenderer.DrawAxisPart(6, plot.Axis(2), plot.Meta, Grf)
                             xTicks = False
                             If plot.Axis(3).TickMajor.Active Then xTicks = True
                             If plot.Axis(3).TickMinor.Active Then xTicks = True
-                            Call LineRenderer.DrawAxisElement(6, plot.Axis(3), plot.Meta, Grf)
+                            Call LineRenderer.DrawAxisPart(6, plot.Axis(3), plot.Meta, Grf)
                         Case 2 'GRID LINES.
                             xGrid = False
                             If plot.Axis(2).GridMajor.Active Then xGrid = True
                             If plot.Axis(2).GridMinor.Active Then xGrid = True
-                            If xGrid Then Call LineRenderer.DrawAxisElement(2, plot.Axis(2), plot.Meta, Grf)
+                            If xGrid Then Call LineRenderer.DrawAxisPart(2, plot.Axis(2), plot.Meta, Grf)
                             ' Axis 3's grid is drawn only when axis 2 has none, so at most one
                             ' horizontal-axis grid is drawn.
                             If Not xGrid Then
                                 If plot.Axis(3).GridMajor.Active Then xGrid = True
                                 If plot.Axis(3).GridMinor.Active Then xGrid = True
-                                If xGrid Then Call LineRenderer.DrawAxisElement(2, plot.Axis(3), plot.Meta, Grf)
+                                If xGrid Then Call LineRenderer.DrawAxisPart(2, plot.Axis(3), plot.Meta, Grf)
                             End If
                             ' The extra lines are drawn with this grid pass using mode 0, and with
                             ' the vertical grid pass using mode 1.
@@ -448,28 +448,28 @@ Partial Module AxisLayoutModule
                             If plot.Axis(0).Ref.Active Then Call AxisGeometry.DrawTickLabels(plot.Axis(0), Grf)
                             If plot.Axis(1).Ref.Active Then Call AxisGeometry.DrawTickLabels(plot.Axis(1), Grf)
                         Case 7 'VERTICAL AXIS LINES.
-                            If plot.Axis(0).Line.Active = 1 Then Call LineRenderer.DrawAxisElement(7, plot.Axis(0), plot.Meta, Grf)
-                            If plot.Axis(1).Line.Active = 1 Then Call LineRenderer.DrawAxisElement(7, plot.Axis(1), plot.Meta, Grf)
+                            If plot.Axis(0).Line.Active = 1 Then Call LineRenderer.DrawAxisPart(7, plot.Axis(0), plot.Meta, Grf)
+                            If plot.Axis(1).Line.Active = 1 Then Call LineRenderer.DrawAxisPart(7, plot.Axis(1), plot.Meta, Grf)
                         Case 9 'RIGHT/LEFT AXIS TICKS.
                             'TRANSFER MAJOR AND MINOR TICK LINES TO METAFILE.
                             yTicks = False
                             If plot.Axis(0).TickMajor.Active Then yTicks = True
                             If plot.Axis(0).TickMinor.Active Then yTicks = True
-                            If yTicks Then Call LineRenderer.DrawAxisElement(9, plot.Axis(0), plot.Meta, Grf)
+                            If yTicks Then Call LineRenderer.DrawAxisPart(9, plot.Axis(0), plot.Meta, Grf)
                             yTicks = False
                             If plot.Axis(1).TickMajor.Active Then yTicks = True
                             If plot.Axis(1).TickMinor.Active Then yTicks = True
-                            If yTicks Then Call LineRenderer.DrawAxisElement(9, plot.Axis(1), plot.Meta, Grf)
+                            If yTicks Then Call LineRenderer.DrawAxisPart(9, plot.Axis(1), plot.Meta, Grf)
                         Case 3 'VERTICAL GRID LINES.
                             yGrid = False
                             If plot.Axis(0).GridMajor.Active Then yGrid = True
                             If plot.Axis(0).GridMinor.Active Then yGrid = True
-                            If yGrid Then Call LineRenderer.DrawAxisElement(3, plot.Axis(0), plot.Meta, Grf)
+                            If yGrid Then Call LineRenderer.DrawAxisPart(3, plot.Axis(0), plot.Meta, Grf)
                             ' Axis 1's grid is drawn only when axis 0 has none.
                             If Not yGrid Then
                                 If plot.Axis(1).GridMajor.Active Then yGrid = True
                                 If plot.Axis(1).GridMinor.Active Then yGrid = True
-                                If yGrid Then Call LineRenderer.DrawAxisElement(3, plot.Axis(1), plot.Meta, Grf)
+                                If yGrid Then Call LineRenderer.DrawAxisPart(3, plot.Axis(1), plot.Meta, Grf)
                             End If
                             Call LineRenderer.DrawRotatedExtraLines(1, plot.Meta, plot.NumExtraLines, plot.ExtraLines, plot.ExtraLineAddEnds, plot.Axis(0), plot.Axis(2), Grf)
                         Case 16 'PLOT LINES.
@@ -508,19 +508,19 @@ Partial Module AxisLayoutModule
                         Case 14
                             If plot.ShowRawDataSymbols = Enums._YesNo.Yes Then Call DrawPlotLines(orderItem, plotData, plot, Grf, worker)
                         Case 0 'TITLES.
-                            Call ChartHelpers.DrawHorizontalText(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(2), 2, plot.Labs.Title1(2), Grf)
-                            Call ChartHelpers.DrawHorizontalText(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(2), 2, plot.Labs.Title2(2), Grf)
-                            Call ChartHelpers.DrawHorizontalText(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(3), 3, plot.Labs.Title1(3), Grf)
-                            Call ChartHelpers.DrawHorizontalText(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(3), 3, plot.Labs.Title2(3), Grf)
-                            Call ChartHelpers.DrawVerticalText(plot.Meta.Title1(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Labs.Title1(0), Grf)
-                            Call ChartHelpers.DrawVerticalText(plot.Meta.Title2(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Labs.Title2(0), Grf)
-                            Call ChartHelpers.DrawVerticalText(plot.Meta.Title1(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Labs.Title1(1), Grf)
-                            Call ChartHelpers.DrawVerticalText(plot.Meta.Title2(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Labs.Title2(1), Grf)
+                            Call ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(2), 2, plot.Labs.Title1(2), Grf)
+                            Call ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(2), 2, plot.Labs.Title2(2), Grf)
+                            Call ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(3), 3, plot.Labs.Title1(3), Grf)
+                            Call ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(3), 3, plot.Labs.Title2(3), Grf)
+                            Call ChartHelpers.DrawTitle(plot.Meta.Title1(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Labs.Title1(0), Grf)
+                            Call ChartHelpers.DrawTitle(plot.Meta.Title2(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Labs.Title2(0), Grf)
+                            Call ChartHelpers.DrawTitle(plot.Meta.Title1(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Labs.Title1(1), Grf)
+                            Call ChartHelpers.DrawTitle(plot.Meta.Title2(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Labs.Title2(1), Grf)
                         Case 1 'AXIS LABELS.
-                            Call ChartHelpers.DrawHorizontalText(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.AxisLabelLoc(2), 2, plot.Axis(2).Label, Grf)
-                            Call ChartHelpers.DrawHorizontalText(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.AxisLabelLoc(3), 3, plot.Axis(3).Label, Grf)
-                            Call ChartHelpers.DrawVerticalText(plot.Meta.AxisLabelLoc(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Axis(0).Label, Grf)
-                            Call ChartHelpers.DrawVerticalText(plot.Meta.AxisLabelLoc(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Axis(1).Label, Grf)
+                            Call ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.AxisLabelLoc(2), 2, plot.Axis(2).Label, Grf)
+                            Call ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.AxisLabelLoc(3), 3, plot.Axis(3).Label, Grf)
+                            Call ChartHelpers.DrawTitle(plot.Meta.AxisLabelLoc(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Axis(0).Label, Grf)
+                            Call ChartHelpers.DrawTitle(plot.Meta.AxisLabelLoc(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Axis(1).Label, Grf)
                         Case 18 'COMMENTS.
                             For commentNo = 1 To plot.Labs.NumComments
                                 Call LineRenderer.DrawValueLabel(False, plot.Labs.Comments(commentNo), plot.Axis(0), plot.Axis(3), plot.Meta, Grf)
@@ -530,23 +530,23 @@ Partial Module AxisLayoutModule
             End Using
         End Using
         'RESTORE LABEL VALUES.
-        Call ChartHelpers.RestoreLabelText(plot.Axis(2).Label)
-        Call ChartHelpers.RestoreLabelText(plot.Axis(3).Label)
-        Call ChartHelpers.RestoreLabelText(plot.Axis(0).Label)
-        Call ChartHelpers.RestoreLabelText(plot.Axis(1).Label)
-        Call ChartHelpers.RestoreLabelText(plot.Labs.Title1(2))
-        Call ChartHelpers.RestoreLabelText(plot.Labs.Title2(2))
-        Call ChartHelpers.RestoreLabelText(plot.Labs.Title1(3))
-        Call ChartHelpers.RestoreLabelText(plot.Labs.Title2(3))
-        Call ChartHelpers.RestoreLabelText(plot.Labs.Title1(0))
-        Call ChartHelpers.RestoreLabelText(plot.Labs.Title2(0))
-        Call ChartHelpers.RestoreLabelText(plot.Labs.Title1(1))
-        Call ChartHelpers.RestoreLabelText(plot.Labs.Title2(1))
+        Call ChartHelpers.ClearLabelText(plot.Axis(2).Label)
+        Call ChartHelpers.ClearLabelText(plot.Axis(3).Label)
+        Call ChartHelpers.ClearLabelText(plot.Axis(0).Label)
+        Call ChartHelpers.ClearLabelText(plot.Axis(1).Label)
+        Call ChartHelpers.ClearLabelText(plot.Labs.Title1(2))
+        Call ChartHelpers.ClearLabelText(plot.Labs.Title2(2))
+        Call ChartHelpers.ClearLabelText(plot.Labs.Title1(3))
+        Call ChartHelpers.ClearLabelText(plot.Labs.Title2(3))
+        Call ChartHelpers.ClearLabelText(plot.Labs.Title1(0))
+        Call ChartHelpers.ClearLabelText(plot.Labs.Title2(0))
+        Call ChartHelpers.ClearLabelText(plot.Labs.Title1(1))
+        Call ChartHelpers.ClearLabelText(plot.Labs.Title2(1))
         For restoreIndex = 1 To plot.Labs.NumComments
-            Call ChartHelpers.RestoreLabelText(plot.Labs.Comments(restoreIndex))
+            Call ChartHelpers.ClearLabelText(plot.Labs.Comments(restoreIndex))
         Next restoreIndex
-        Call ChartHelpers.RestoreLabelText(plot.Legend.Label)
-        Call ChartHelpers.RestoreLabelText(plot.Legend.Label2)
+        Call ChartHelpers.ClearLabelText(plot.Legend.Label)
+        Call ChartHelpers.ClearLabelText(plot.Legend.Label2)
     End Sub
 End Module
 End Namespace

@@ -164,9 +164,9 @@ Namespace Charting
                     End If
                     i = BarS.BD.iGroup(GrpNum, SubGrpNum)
                     'Draw each bar, each subgroup
-                    UseSubG2 = LineRenderer.DoAction(i, 100)
-                    UseSubG11 = LineRenderer.DoAction(GrpNum, 100)
-                    UseSubG1 = LineRenderer.DoAction(SubGrpNum, 100)
+                    UseSubG2 = MathHelper.WrapIndex(i, 100)
+                    UseSubG11 = MathHelper.WrapIndex(GrpNum, 100)
+                    UseSubG1 = MathHelper.WrapIndex(SubGrpNum, 100)
                     ' With a single factor, colour follows the group rather than the subgroup.
                     If (BarS.NumFactors = 1) Then UseSubG1 = UseSubG11
 
@@ -333,14 +333,14 @@ Namespace Charting
                             Select Case BarS.BarS.BarOrDot
                                 Case BRAVATRO.Enums._BarOrDot.Bar
                                     If BarS.BarS.ShowFill <> 0 Then
-                                        LineRenderer.DrawFilledBars(BarS.Meta.Rotated, UseSubG1, BarS.BarS.FillGroups, BarSt, BarEd, LineY2, BarLoc, BarS.Meta, g)
+                                        LineRenderer.FillBar(BarS.Meta.Rotated, UseSubG1, BarS.BarS.FillGroups, BarSt, BarEd, LineY2, BarLoc, BarS.Meta, g)
                                     End If
                                 Case BRAVATRO.Enums._BarOrDot.Dot
                                     If (BarS.BarS.ShowSymbol <> 0) Then
                                         If (Block2) Then
                                             XPtr = BarLabelLoc
                                             YPtr = BarLoc
-                                            Call LineRenderer.G_Symbol(UseSubG1, BarS.BarS.SymGroups, BarS.BarS.FillGroups, XPtr, YPtr, BarS.Meta, g)
+                                            Call LineRenderer.DrawSymbol(UseSubG1, BarS.BarS.SymGroups, BarS.BarS.FillGroups, XPtr, YPtr, BarS.Meta, g)
                                         End If
                                     End If
                             End Select
@@ -361,11 +361,11 @@ Namespace Charting
                                     ' from the axis range in data values unless custom decimals
                                     ' are set.
                                     If (BarS.DataLabelFormat.DecimalsAuto) Then
-                                        LineRenderer.GetNumberDecimals(YMinValue, YmaxValue, BarS.DataLabelFormat)
+                                        LineRenderer.SetAutoDecimals(YMinValue, YmaxValue, BarS.DataLabelFormat)
                                     Else
                                         BarS.DataLabelFormat.NumDecimals = BarS.DataLabelFormat.NumCustomDecimals
                                     End If
-                                    BarS.DataLabelFormat.FormatString()
+                                    BarS.DataLabelFormat.BuildFormatStrings()
                                     BarS.DataLabel.Text = Format(YV, BarS.DataLabelFormat.OutNumberFormatString)
 
                                     If (Block1) Then
@@ -409,7 +409,7 @@ Namespace Charting
                                             UseColor = 2
                                         End If
                                     End If
-                                    Call LineRenderer.DrawBorderLines(BarS.Meta.Rotated, UseSubG1, BarSt, BarEd, LineY2, BarLoc, UseColor, BarS.BarS.Border.Line, BarS.BarS.FillGroups, BarS.Meta, g)
+                                    Call LineRenderer.DrawBarBorder(BarS.Meta.Rotated, UseSubG1, BarSt, BarEd, LineY2, BarLoc, UseColor, BarS.BarS.Border.Line, BarS.BarS.FillGroups, BarS.Meta, g)
                                 Case BRAVATRO.Enums._BarOrDot.Dot
                                     If (BarS.BarS.ShowLine <> 0) Then
                                         Call LineRenderer.DrawPlotLine(BarS.Meta.Rotated, BarS.Meta.VertDirection, UseSubG1, BarLabelLoc, LineY2, BarLabelLoc, BarLoc, BarS.BarS.Line.Line, LineRenderer.ToFillGroups(BarS.BarS.SymGroups), BarS.Meta, g)
@@ -441,9 +441,9 @@ Namespace Charting
                         If (m > 0) Then
                             ReDim Preserve PlotArray(m)
                             If (BarS.BarS.BarOrDot = BRAVATRO.Enums._BarOrDot.Bar) Then
-                                Call LineRenderer.G_ConnectVal(0, UseSubG1, BarS.BarS.ConnectWithinMeans.Line, BarS.BarS.FillGroups, m, PlotArray, CoordinatesType, BarS.Meta, g)
+                                Call LineRenderer.DrawConnectLine(0, UseSubG1, BarS.BarS.ConnectWithinMeans.Line, BarS.BarS.FillGroups, m, PlotArray, CoordinatesType, BarS.Meta, g)
                             Else
-                                Call LineRenderer.G_ConnectVal(0, UseSubG1, BarS.BarS.ConnectWithinMeans.Line, BarS.BarS.SymGroups, m, PlotArray, CoordinatesType, BarS.Meta, g)
+                                Call LineRenderer.DrawConnectLine(0, UseSubG1, BarS.BarS.ConnectWithinMeans.Line, BarS.BarS.SymGroups, m, PlotArray, CoordinatesType, BarS.Meta, g)
                             End If
                         End If
                     Next
@@ -463,9 +463,9 @@ Namespace Charting
                         If (m > 0) Then
                             ReDim Preserve PlotArray(m)
                             If (BarS.BarS.BarOrDot = BRAVATRO.Enums._BarOrDot.Bar) Then
-                                Call LineRenderer.G_ConnectVal(0, UseSubG11, BarS.BarS.ConnectBetweenMeans.Line, BarS.BarS.FillGroups, m, PlotArray, CoordinatesType2, BarS.Meta, g)
+                                Call LineRenderer.DrawConnectLine(0, UseSubG11, BarS.BarS.ConnectBetweenMeans.Line, BarS.BarS.FillGroups, m, PlotArray, CoordinatesType2, BarS.Meta, g)
                             Else
-                                Call LineRenderer.G_ConnectVal(0, UseSubG11, BarS.BarS.ConnectBetweenMeans.Line, BarS.BarS.SymGroups, m, PlotArray, CoordinatesType2, BarS.Meta, g)
+                                Call LineRenderer.DrawConnectLine(0, UseSubG11, BarS.BarS.ConnectBetweenMeans.Line, BarS.BarS.SymGroups, m, PlotArray, CoordinatesType2, BarS.Meta, g)
                             End If
                         End If
                     Next
@@ -530,11 +530,11 @@ Namespace Charting
                     If (BarS.BarS.ShowSymbol <> 0) Then
                         If (Block1) Then
                             If BarS.NumFactors = 1 Then
-                                UseSubG1 = LineRenderer.DoAction(GrpNum, 100)
+                                UseSubG1 = MathHelper.WrapIndex(GrpNum, 100)
                             Else
-                                UseSubG1 = LineRenderer.DoAction(SubGrpNum, 100)
+                                UseSubG1 = MathHelper.WrapIndex(SubGrpNum, 100)
                             End If
-                            Call LineRenderer.G_Symbol(UseSubG1, BarS.BarS.SymGroups, BarS.BarS.FillGroups, PlotX, PlotY, BarS.Meta, g)
+                            Call LineRenderer.DrawSymbol(UseSubG1, BarS.BarS.SymGroups, BarS.BarS.FillGroups, PlotX, PlotY, BarS.Meta, g)
                         End If
 
                     End If

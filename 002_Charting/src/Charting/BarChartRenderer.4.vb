@@ -236,7 +236,7 @@ Partial Module BarChartRenderer
                 ' MeasureRotatedLabel returns. Only this value is positioned vertically further
                 ' down.
                 If .Axis(sIndex).Label.Rotation(LayType) = 3 Then
-                    Call AxisGeometry.MeasureRotatedLabel(.Axis(sIndex).Label, jLabLen, jLabWidth, e)
+                    Call AxisGeometry.LabelRotExtent(.Axis(sIndex).Label, jLabLen, jLabWidth, e)
                     .Meta.AxisLoc(o) += .Axis(sIndex).Label.MarginAbove(LayType)
                     .Meta.AxisLabelLoc(o) = .Meta.AxisLoc(o)
                     .Meta.AxisLoc(o) += jLabLen + .Axis(sIndex).Label.MarginBelow(LayType)
@@ -323,7 +323,7 @@ Partial Module BarChartRenderer
             If Len(.Axis(j).Label.Text) > 0 And .Axis(j).Label.Active Then
                 LayType = .Axis(j).Label.LayType
                 If .Axis(j).Label.Rotation(LayType) = 3 Then
-                    Call AxisGeometry.MeasureRotatedLabel(.Axis(j).Label, iLabLen, _
+                    Call AxisGeometry.LabelRotExtent(.Axis(j).Label, iLabLen, _
                         OPLabWidth, e)
                     RtLoc += .Axis(j).Label.MarginAbove(LayType)
                     .Meta.AxisLabelLoc(c) = RtLoc
@@ -495,7 +495,7 @@ Partial Module BarChartRenderer
             ' of the legend position.
             LayType = .Axis(sIndex).Label.LayType
             If .Axis(sIndex).Label.Rotation(LayType) = 3 Then
-                Call AxisGeometry.MeasureRotatedLabel( _
+                Call AxisGeometry.LabelRotExtent( _
                     .Axis(sIndex).Label, OPLabHeight, OPLabLen, e)
                 ' The alignment places the label's centre on the top edge (0), the middle (1) or
                 ' the bottom edge (2). With top 50, bottom 350 and a length of 100, these give 0,
@@ -517,7 +517,7 @@ Partial Module BarChartRenderer
 
             LayType = .Axis(j).Label.LayType
             If .Axis(j).Label.Rotation(LayType) = 3 Then
-                Call AxisGeometry.MeasureRotatedLabel( _
+                Call AxisGeometry.LabelRotExtent( _
                     .Axis(j).Label, LabLenO, LabHeightO, e)
                 Select Case .Axis(j).Label.HortAlign(LayType)
                 Case 0
@@ -544,19 +544,19 @@ Partial Module BarChartRenderer
             ' This must come last, since every AxisLineLoc is final only here. Each axis passes
             ' its own line first and the opposite line second. Left and right use the Intercept
             ' and Slope at .Meta.iX, and top and bottom use those at .Meta.iY.
-            .Meta.AxisExactLoc(o) = AxisGeometry.GetCrossesAxis(.Axis(sIndex).CrossesAxis, _
+            .Meta.AxisExactLoc(o) = AxisGeometry.AxisLineLoc(.Axis(sIndex).CrossesAxis, _
                     .Axis(sIndex).ScaleOpposite, .Axis(sIndex).LogBaseIdOpposite, .Meta.AxisLineLoc(o), _
                     .Meta.AxisLineLoc(c), .Meta.Intercept(.Meta.iX), .Meta.Slope(.Meta.iX))
 
-            .Meta.AxisExactLoc(c) = AxisGeometry.GetCrossesAxis(.Axis(j).CrossesAxis, _
+            .Meta.AxisExactLoc(c) = AxisGeometry.AxisLineLoc(.Axis(j).CrossesAxis, _
                     .Axis(j).ScaleOpposite, .Axis(j).LogBaseIdOpposite, .Meta.AxisLineLoc(c), _
                     .Meta.AxisLineLoc(o), .Meta.Intercept(.Meta.iX), .Meta.Slope(.Meta.iX))
 
-            .Meta.AxisExactLoc(iY) = AxisGeometry.GetCrossesAxis(.Axis(L).CrossesAxis, _
+            .Meta.AxisExactLoc(iY) = AxisGeometry.AxisLineLoc(.Axis(L).CrossesAxis, _
                     .Axis(L).ScaleOpposite, .Axis(L).LogBaseIdOpposite, .Meta.AxisLineLoc(iY), _
                     .Meta.AxisLineLoc(iX), .Meta.Intercept(.Meta.iY), .Meta.Slope(.Meta.iY))
 
-            .Meta.AxisExactLoc(iX) = AxisGeometry.GetCrossesAxis(.Axis(W).CrossesAxis, _
+            .Meta.AxisExactLoc(iX) = AxisGeometry.AxisLineLoc(.Axis(W).CrossesAxis, _
                     .Axis(W).ScaleOpposite, .Axis(W).LogBaseIdOpposite, .Meta.AxisLineLoc(iX), _
                     .Meta.AxisLineLoc(iY), .Meta.Intercept(.Meta.iY), .Meta.Slope(.Meta.iY))
         End With

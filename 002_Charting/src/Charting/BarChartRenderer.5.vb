@@ -75,13 +75,13 @@ Namespace Charting
 
 
                 If (Chart.Legend.ShowFill <> 0) Then
-                    LineRenderer.chFill(Chart.Legend.Transparency, Chart.Legend.Fill, ax, ay, Chart.Legend.Top, k, g)
+                    LineRenderer.FillLegendArea(Chart.Legend.Transparency, Chart.Legend.Fill, ax, ay, Chart.Legend.Top, k, g)
                 End If
 
 
                 If (Chart.Legend.ShowFrame <> 0) Then
 
-                    LineRenderer.chDrawFrame(Chart.Legend.Frame, ax, ay, Chart.Legend.Top, k, g)
+                    LineRenderer.DrawLegendFrame(Chart.Legend.Frame, ax, ay, Chart.Legend.Top, k, g)
                 End If
 
                 ' Layout runs before the entries are drawn, because pass 3 reads the positions and
@@ -119,7 +119,7 @@ Namespace Charting
                     Case 1 ' Lines
                         LegendLayout.DrawVerticalLabels(d, Chart.NumLines, Chart.Legend, Chart.ExtraLines, Chart.Line, g)
                     Case 2 ' Extra symbols
-                        LegendLayout.DrawSymbolLabels(d, Chart.Legend, Chart.ExtraSymbols, g)
+                        LegendLayout.DrawExtraSymbolEntries(d, Chart.Legend, Chart.ExtraSymbols, g)
                 End Select
             Next i
 
@@ -171,13 +171,13 @@ Namespace Charting
                                     .BorderWidth = tLine.Style.Width
                                     .BorderColorTransparency = tLine.Transparency
                                     .Fill = DirectCast(tFill.Clone, ChartStructures.FillStructure)
-                                    .FillTransparency = CInt(ChartHelpers.chGetFillTransparency(count, BFG))
+                                    .FillTransparency = LineRenderer.ResolveFormat(count, BFG).Transparency
                                 End With
 
                             Else
                                 sym = LineRenderer.GetSymbolWithFill(count, SymGroups, BFG)
                             End If
-                            If d = 1 Then LegendLayout.chUpdateLabelPosition(j1, Legend.GLab(count).NewColumn, Legend)
+                            If d = 1 Then LegendLayout.StartNewColumn(j1, Legend.GLab(count).NewColumn, Legend)
 
                             If (.CustomTitle = 1) Then
                                 tempTitle = DirectCast(.Title.Clone, ChartStructures.TextLineStructure)
@@ -196,7 +196,7 @@ Namespace Charting
 
                                         If IsBar = BRAVATRO.Enums._BarOrDot.Bar Then
                                             temp.Color = ChartAxisHelpers.GetFillArgb(tFill)
-                                            temp.Transparency = CInt(ChartHelpers.chGetFillTransparency(count, BFG))
+                                            temp.Transparency = LineRenderer.ResolveFormat(count, BFG).Transparency
                                         Else
                                             temp.Color = ChartAxisHelpers.GetFillArgb(sym.Fill)
                                             temp.Transparency = sym.FillTransparency
@@ -210,9 +210,9 @@ Namespace Charting
                                 temp = DirectCast(.TxT.Clone, ChartStructures.TextLineStructure)
                             End If
                             If (.CustomLayout = 0) Then
-                                ChartAxisHelpers.cChkPositionPlusAttributes(Legend.GLab(0).TxT, temp)
+                                ChartAxisHelpers.CopyTextLayout(Legend.GLab(0).TxT, temp)
                             Else
-                                ChartAxisHelpers.cChkPositionPlusAttributes(.TxT, temp)
+                                ChartAxisHelpers.CopyTextLayout(.TxT, temp)
 
 
                             End If

@@ -139,14 +139,14 @@ Partial Friend Module BarChartRenderer
 
                 ' The axes and grid lines are sized before parsing. This gives Axis indices 0 to 3
                 ' and two grid lines of each kind for the reads below.
-                ChartHelpers.ResizeAxis(3, Axis)
+                ChartHelpers.InitializeAxes(3, Axis)
                 ReDim GridLine1(1)
                 ReDim GridLine2(1)
                 ' These parts are reset so that nothing from earlier settings survives in them.
-                Call Legend.Reset()
+                Call Legend.Initialize()
                 Call Labs.Reset()
-                Call PD.Reset()
-                Call Meta.Reset()
+                Call PD.Initialize()
+                Call Meta.Initialize()
 
                 'Version
                 I = I + 1
@@ -236,7 +236,7 @@ Partial Friend Module BarChartRenderer
                 I = I + 1
                 Labs.ParseFourTitles(DataString(I))
                 'Legend
-                LegendCount = StorageHelper.Clamp(NumFactors, 3, 2)
+                LegendCount = StorageHelper.SelectByFactorCount(NumFactors, 3, 2)
                 I = I + 1
                 Legend.Initialize(LegendCount, DataString(I), 17)
                 'Meta
@@ -250,7 +250,7 @@ Partial Friend Module BarChartRenderer
                     Order(N) = ColorConversion.ToDouble2(DataString(I))
                 Next N
                 I = I + 1
-                PD.Parse(DataString(I))
+                PD.ParseText(DataString(I))
 
                 I = I + 1
                 ExtraSymbols.Deserialize(DataString(I))
@@ -318,7 +318,7 @@ Partial Friend Module BarChartRenderer
                 BarS.Border.Parse(DataString(I))
                 'BarSFillGroups
                 I = I + 1
-                BarS.FillGroups.Parse(DataString(I))
+                BarS.FillGroups.ParseText(DataString(I))
                 'BarSLine
                 I = I + 1
                 BarS.Line.Parse(DataString(I))

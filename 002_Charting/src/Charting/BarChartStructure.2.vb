@@ -35,10 +35,10 @@ Partial Module BarChartRenderer
             ' both start inactive.
             ReDim GridLine1(1)
             ReDim GridLine2(1)
-            Legend.FormDefaults()
+            Legend.Initialize()
             Labs.FormDefaults()
-            PD.FormDefaults()
-            Meta.FormDefaults()
+            PD.Initialize()
+            Meta.Initialize()
 
             ''Data table
             Ex.Version = 0
@@ -115,8 +115,8 @@ Partial Module BarChartRenderer
             PD.ShowBackgroundFrame = _YesNo.No
             PD.ShowInteriorFill = _YesNo.Yes
             ''Defaults for connect lines
-            LineRenderer.LineNoFormatDefaults(_LineDirection.Vertical, Color.Black, BarS.ConnectBetweenMeans)
-            LineRenderer.LineNoFormatDefaults(_LineDirection.Vertical, Color.Black, BarS.ConnectWithinMeans)
+            LineRenderer.InitializeLine(_LineDirection.Vertical, Color.Black, BarS.ConnectBetweenMeans)
+            LineRenderer.InitializeLine(_LineDirection.Vertical, Color.Black, BarS.ConnectWithinMeans)
             ' With two factors the between-means connect line takes its format from the group.
             If NumFactors = 2 Then
                 BarS.ConnectBetweenMeans.Line.FormatSource = _ObjectFormatSource.Group

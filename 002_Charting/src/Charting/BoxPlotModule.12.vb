@@ -13,7 +13,7 @@ Partial Module BoxPlotModule
 
             V(0) = StringTable2.GetText(2624)
             b = V
-            Ptr = LineParser.ParseFields(SD2, C2, b)
+            Ptr = LineParser.ParseFields(SD2, ReportSettings.ChDel, b)
             ' Fewer than eleven fields means the text is unusable, so the structure falls back to
             ' defaults and nothing below runs. The total field count still depends on NumLines and
             ' NumOrder, which are read later.
@@ -28,7 +28,7 @@ Partial Module BoxPlotModule
             J = 0
 
             ' Axis(0) through Axis(3) are read below, so the array must reach index 3.
-            Call ChartHelpers.InitializeAxisArray(3, Axis)
+            Call ChartHelpers.InitializeAxes(3, Axis)
             ' Only indices 0 and 1 of each grid line array are read and written.
             ReDim GridLine1(1)
             ReDim GridLine2(1)
@@ -75,7 +75,7 @@ Partial Module BoxPlotModule
             For I = 0 To NumOrder
                 J = J + 1 : Order(I) = CInt(ColorConversion.ToDouble2(b(J)))
             Next I
-            J = J + 1 : PlotData.Parse(b(J))
+            J = J + 1 : PlotData.ParseText(b(J))
             J = J + 1 : ExtraSymbols.Deserialize(b(J))
 
             ' The DendroLimits fields follow ExtraSymbols, and the remaining Dendro fields follow
@@ -94,7 +94,7 @@ Partial Module BoxPlotModule
             J = J + 1 : Dendro.ShowNonClusterLine = CInt(ColorConversion.ToDouble2(b(J)))
             ' LineSource is stored as the enum's integer value and cast back here.
             J = J + 1 : Dendro.LineSource = CType(CInt(ColorConversion.ToDouble2(b(J))), _ParentCustom)
-            J = J + 1 : Dendro.ClusterFill.Parse(b(J))
+            J = J + 1 : Dendro.ClusterFill.ParseText(b(J))
             J = J + 1 : Dendro.ClusterLine.Parse(b(J))
             J = J + 1 : Dendro.NonClusterLine.Parse(b(J))
             J = J + 1 : Dendro.NonClusterLineAddEnds.Deserialize(b(J))
@@ -110,9 +110,9 @@ Partial Module BoxPlotModule
 
             Ptr = 0
 
-            ' Fields are joined with C2, the same delimiter LoadFromText splits on. Version goes
+            ' Fields are joined with ChDel (PlotData's own text uses ChDel2), the same delimiter LoadFromText splits on. Version goes
             ' first, and the field order is fixed by LoadFromText.
-            d = C2
+            d = ReportSettings.ChDel
             ST = Version.ToString
             ST = ST & d & NumItems.ToString
             ST = ST & d & NumLines.ToString
@@ -225,7 +225,7 @@ Partial Module BoxPlotModule
         Dim ObjOrder() As Integer     'Final indexes of subordered data
         Dim Xfactor, Yfactor As Double 'XY product of length of trace indexes
 
-        Dim PlotType As PlotKind
+        Dim PlotType As BarChartRenderer.PlotKind
         '''<summary>Output plot title.</summary>
         Dim PlotTitle As String
         Dim ProcDataInputType As _ProcDataInputType    'This tells how this plot was specified

@@ -182,7 +182,7 @@ Partial Module BoxPlotModule
                 'Check to see if the line will be shown
                 If .Show <> 0 And LineActive <> 0 Then
                     If apass = 1 Then
-                        Call LegendLayout.NewColumn(icont, Legend.VLab(i).NewColumn, Legend)
+                        Call LegendLayout.StartNewColumn(icont, Legend.VLab(i).NewColumn, Legend)
                     End If
                     'Check on title
                     If .CustomTitle = 1 Then
@@ -219,9 +219,9 @@ Partial Module BoxPlotModule
                     End If
 
                     If .CustomLayout = 0 Then
-                        Call ChartAxisHelpers.SetLinkText(Legend.VLab(0).TxT, ltitle)
+                        Call ChartAxisHelpers.CopyTextLayout(Legend.VLab(0).TxT, ltitle)
                     Else
-                        Call ChartAxisHelpers.SetLinkText(.TxT, ltitle)
+                        Call ChartAxisHelpers.CopyTextLayout(.TxT, ltitle)
                     End If
 
                     ' BeginX is reused here only as the layout-type index. Its real value is set

@@ -24,7 +24,7 @@ Partial Module BoxPlotModule
                 End With
                 If (.Show <> 0) And (plot.ExtraSymbols.Ref(index).Active = 1) And (plot.ExtraSymbols.Ref(index).Valid = 1) Then
                     If pass = 1 Then
-                        LegendLayout.CheckNewColumn(columnIndex, plot.Legend.SLab(index).NewColumn, plot.Legend)
+                        LegendLayout.StartNewColumn(columnIndex, plot.Legend.SLab(index).NewColumn, plot.Legend)
                     End If
                     If .CustomTitle = 1 Then : titleLine = CType(.Title.Clone(), ChartStructures.TextLineStructure)
                     End If
@@ -44,9 +44,9 @@ Partial Module BoxPlotModule
                         textLine = CType(.TxT.Clone(), ChartStructures.TextLineStructure)
                     End If
                     If .CustomLayout = 0 Then
-                        ChartAxisHelpers.ApplyLayout(plot.Legend.SLab(0).TxT, textLine)
+                        ChartAxisHelpers.CopyTextLayout(plot.Legend.SLab(0).TxT, textLine)
                     Else
-                        ChartAxisHelpers.ApplyLayout(.TxT, textLine)
+                        ChartAxisHelpers.CopyTextLayout(.TxT, textLine)
                     End If
 
                     layoutType = textLine.LayType
@@ -277,8 +277,8 @@ Partial Module BoxPlotModule
             With legend.GLab(groupIndex)
                 columnIndex = 0
                 If (.Show <> 0) And (legend.ShowGroups = 1) And (groupIndex <= groupCount) Then
-                    primaryFormat = LineRenderer.GetFillFormat(groupIndex, primaryFills)
-                    secondaryFormat = LineRenderer.GetFillFormat(groupIndex, secondaryFills)
+                    primaryFormat = LineRenderer.ResolveFormat(groupIndex, primaryFills)
+                    secondaryFormat = LineRenderer.ResolveFormat(groupIndex, secondaryFills)
                     ' The second symbol is cloned before the fills are set. Both share the gray
                     ' base and then take the primary and secondary fills.
                     symbol.Initialize(-3, System.Drawing.Color.LightGray)
@@ -288,7 +288,7 @@ Partial Module BoxPlotModule
                     secondSymbol.Fill = CType(secondaryFormat.Fill.Clone(), ChartStructures.FillStructure)
                     secondSymbol.FillTransparency = secondaryFormat.Transparency
                     If pass = 1 Then
-                        LegendLayout.CheckNewColumn(columnIndex, legend.GLab(groupIndex).NewColumn, legend)
+                        LegendLayout.StartNewColumn(columnIndex, legend.GLab(groupIndex).NewColumn, legend)
                     End If
                     If .CustomTitle = 1 Then : titleLine = CType(.Title.Clone(), ChartStructures.TextLineStructure)
                     End If
@@ -307,9 +307,9 @@ Partial Module BoxPlotModule
                         textLine = CType(.TxT.Clone(), ChartStructures.TextLineStructure)
                     End If
                     If .CustomLayout = 0 Then
-                        ChartAxisHelpers.ApplyLayout(legend.GLab(0).TxT, textLine)
+                        ChartAxisHelpers.CopyTextLayout(legend.GLab(0).TxT, textLine)
                     Else
-                        ChartAxisHelpers.ApplyLayout(.TxT, textLine)
+                        ChartAxisHelpers.CopyTextLayout(.TxT, textLine)
                     End If
                     textLine.VertAlign(textLine.LayType) = 0
                     If .CustomLabel = 0 Then

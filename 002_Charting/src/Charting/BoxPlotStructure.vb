@@ -12,25 +12,25 @@ Partial Module BoxPlotModule
         Friend Sub SetPlotTypeAndFactors()
             Select Case Formtype
                 Case _FormType.ComboFrm1, _FormType.ComboFrm2
-                    PlotType = PlotKind.ComboPt
+                    PlotType = BarChartRenderer.PlotKind.ComboPt
                     PlotTitle = StringTable2.GetText(532523)
                 Case _FormType.BoxPlotFrm1, _FormType.BoxPlotFrm2
-                    PlotType = PlotKind.BoxPt
+                    PlotType = BarChartRenderer.PlotKind.BoxPt
                     PlotTitle = StringTable2.GetText(38951)
                 Case _FormType.ErrorBarFrm1, _FormType.ErrorBarFrm2
-                    PlotType = PlotKind.ErrBarPt
+                    PlotType = BarChartRenderer.PlotKind.ErrBarPt
                     PlotTitle = StringTable2.GetText(94568)
                 Case _FormType.DensityPlotFrm1, _FormType.DensityPlotFrm2
-                    PlotType = PlotKind.DensityPt
+                    PlotType = BarChartRenderer.PlotKind.DensityPt
                     PlotTitle = StringTable2.GetText(94599)
                 Case _FormType.DotPlotFrm1, _FormType.DotPlotFrm2
-                    PlotType = PlotKind.DotPt
+                    PlotType = BarChartRenderer.PlotKind.DotPt
                     PlotTitle = StringTable2.GetText(39093)
                 Case _FormType.HistogramFrm1, _FormType.HistogramFrm2
-                    PlotType = PlotKind.HistPt
+                    PlotType = BarChartRenderer.PlotKind.HistPt
                     PlotTitle = StringTable2.GetText(39110)
                 Case _FormType.PercentileFrm1, _FormType.PercentileFrm2
-                    PlotType = PlotKind.PctlPt
+                    PlotType = BarChartRenderer.PlotKind.PctlPt
                     PlotTitle = StringTable2.GetText(94537)
             End Select
 
@@ -67,17 +67,17 @@ Partial Module BoxPlotModule
                     Case 10 'Percentile
                         ' Codes 10 to 15 are shown only for their own plot kind or for the
                         ' combined plot. Every other code is always kept.
-                        a = (PlotType = PlotKind.PctlPt) Or (PlotType = PlotKind.ComboPt)
+                        a = (PlotType = BarChartRenderer.PlotKind.PctlPt) Or (PlotType = BarChartRenderer.PlotKind.ComboPt)
                     Case 11 'Box Plot
-                        a = (PlotType = PlotKind.BoxPt Or (PlotType = PlotKind.ComboPt))
+                        a = (PlotType = BarChartRenderer.PlotKind.BoxPt Or (PlotType = BarChartRenderer.PlotKind.ComboPt))
                     Case 12 'Density
-                        a = (PlotType = PlotKind.DensityPt) Or (PlotType = PlotKind.ComboPt)
+                        a = (PlotType = BarChartRenderer.PlotKind.DensityPt) Or (PlotType = BarChartRenderer.PlotKind.ComboPt)
                     Case 13 'Dot Plot
-                        a = (PlotType = PlotKind.DotPt) Or (PlotType = PlotKind.ComboPt)
+                        a = (PlotType = BarChartRenderer.PlotKind.DotPt) Or (PlotType = BarChartRenderer.PlotKind.ComboPt)
                     Case 14 'ErrorBar
-                        a = (PlotType = PlotKind.ErrBarPt) Or (PlotType = PlotKind.ComboPt)
+                        a = (PlotType = BarChartRenderer.PlotKind.ErrBarPt) Or (PlotType = BarChartRenderer.PlotKind.ComboPt)
                     Case 15 'Histogram
-                        a = (PlotType = PlotKind.HistPt) Or (PlotType = PlotKind.ComboPt)
+                        a = (PlotType = BarChartRenderer.PlotKind.HistPt) Or (PlotType = BarChartRenderer.PlotKind.ComboPt)
                     Case 16
                         a = True
                     Case 17
@@ -145,7 +145,7 @@ Partial Module BoxPlotModule
             End If
             ' Field 0 is never read as a setting, because each read advances O first.
             O = 0
-            ChartHelpers.cClassDownLevel(3, Axis)
+            ChartHelpers.InitializeAxes(3, Axis)
 
             ' Both sides and both grid lines get two slots, indexes 0 and 1, before they are
             ' filled below.
@@ -176,23 +176,23 @@ Partial Module BoxPlotModule
             NumSymRefs = CInt(ColorConversion.ToDouble2(S(O)))
             O = O + 1
             ' The axes are stored in the order 2, 3, 0, 1, not by index.
-            Axis(2).ReadPrivate(S(O))
+            Axis(2).ParseFromString(S(O))
             O = O + 1
-            Axis(3).ReadPrivate(S(O))
+            Axis(3).ParseFromString(S(O))
             O = O + 1
-            Axis(0).ReadPrivate(S(O))
+            Axis(0).ParseFromString(S(O))
             O = O + 1
-            Axis(1).ReadPrivate(S(O))
+            Axis(1).ParseFromString(S(O))
             O = O + 1
-            Box.Side(0).BorderLine.ReadPrivate(S(O))
+            Box.Side(0).BorderLine.Parse(S(O))
             O = O + 1
-            Box.Side(1).BorderLine.ReadPrivate(S(O))
+            Box.Side(1).BorderLine.Parse(S(O))
             O = O + 1
             Box.ReadPrivate(S(O))
             O = O + 1
-            Box.Side(0).BoxFill.ReadPrivate(S(O))
+            Box.Side(0).BoxFill.ParseText(S(O))
             O = O + 1
-            Box.Side(1).BoxFill.ReadPrivate(S(O))
+            Box.Side(1).BoxFill.ParseText(S(O))
             O = O + 1
             GapGroup = CInt(ColorConversion.ToDouble2(S(O)))
             O = O + 1
@@ -209,9 +209,9 @@ Partial Module BoxPlotModule
             DataLabelPosition = CInt(ColorConversion.ToDouble2(S(O)))
 
             O = O + 1
-            Box.Side(0).Crossbar.ReadPrivate(S(O))
+            Box.Side(0).Crossbar.Parse(S(O))
             O = O + 1
-            Box.Side(1).Crossbar.ReadPrivate(S(O))
+            Box.Side(1).Crossbar.Parse(S(O))
             O = O + 1
             Box.Side(0).CrossbarTick = CInt(ColorConversion.ToDouble2(S(O)))
             O = O + 1
@@ -230,25 +230,25 @@ Partial Module BoxPlotModule
             Next
 
             O = O + 1
-            Box.Side(0).Whisker.ReadPrivate(S(O))
+            Box.Side(0).Whisker.Parse(S(O))
             O = O + 1
-            Box.Side(1).Whisker.ReadPrivate(S(O))
+            Box.Side(1).Whisker.Parse(S(O))
             O = O + 1
-            Box.Side(0).ConnectBetween.ReadPrivate(S(O))
+            Box.Side(0).ConnectBetween.Parse(S(O))
             O = O + 1
-            Box.Side(1).ConnectBetween.ReadPrivate(S(O))
+            Box.Side(1).ConnectBetween.Parse(S(O))
             O = O + 1
-            Box.Side(0).ConnectWithin.ReadPrivate(S(O))
+            Box.Side(0).ConnectWithin.Parse(S(O))
             O = O + 1
-            Box.Side(1).ConnectWithin.ReadPrivate(S(O))
+            Box.Side(1).ConnectWithin.Parse(S(O))
             O = O + 1
-            Box.ConnectBetween50.ReadPrivate(S(O))
+            Box.ConnectBetween50.Parse(S(O))
             O = O + 1
-            Box.ConnectWithin50.ReadPrivate(S(O))
+            Box.ConnectWithin50.Parse(S(O))
             O = O + 1
-            Box.ConnectBetweenMeans.ReadPrivate(S(O))
+            Box.ConnectBetweenMeans.Parse(S(O))
             O = O + 1
-            Box.ConnectWithinMeans.ReadPrivate(S(O))
+            Box.ConnectWithinMeans.Parse(S(O))
             O = O + 1
             GridLine1(0).Parse(S(O))
             O = O + 1
@@ -259,11 +259,11 @@ Partial Module BoxPlotModule
             GridLine2(1).Parse(S(O))
 
             O = O + 1
-            Grid75.ReadPrivate(S(O))
+            Grid75.Parse(S(O))
             O = O + 1
-            Grid50.ReadPrivate(S(O))
+            Grid50.Parse(S(O))
             O = O + 1
-            Grid25.ReadPrivate(S(O))
+            Grid25.Parse(S(O))
             O = O + 1
             Labs.ReadPrivate(S(O))
             R = 3
@@ -275,9 +275,9 @@ Partial Module BoxPlotModule
             LegendBP.ReadPrivate(S(O))
 
             O = O + 1
-            MedianLine.ReadPrivate(S(O))
+            MedianLine.Parse(S(O))
             O = O + 1
-            MedianSymbols.ReadPrivate(S(O))
+            MedianSymbols.Deserialize(S(O))
             O = O + 1
             Meta.ReadPrivate(S(O))
 
@@ -297,17 +297,17 @@ Partial Module BoxPlotModule
             O = O + 1
             PTile.ReadPrivate(S(O))
             O = O + 1
-            Box.Side(0).OutlierMildSymbols.ReadPrivate(S(O))
+            Box.Side(0).OutlierMildSymbols.Deserialize(S(O))
             O = O + 1
-            Box.Side(1).OutlierMildSymbols.ReadPrivate(S(O))
+            Box.Side(1).OutlierMildSymbols.Deserialize(S(O))
             O = O + 1
-            Box.Side(0).OutlierSevereSymbols.ReadPrivate(S(O))
+            Box.Side(0).OutlierSevereSymbols.Deserialize(S(O))
             O = O + 1
-            Box.Side(1).OutlierSevereSymbols.ReadPrivate(S(O))
+            Box.Side(1).OutlierSevereSymbols.Deserialize(S(O))
             O = O + 1
-            DotPlot.ReadPrivate(S(O))
+            DotPlot.Deserialize(S(O))
             O = O + 1
-            ExtraSymbols.ReadPrivate(S(O))
+            ExtraSymbols.Deserialize(S(O))
 
             O = O + 1
             Xfactor = MathHelper.ToDoubleOrDefault(ColorConversion.ToDouble2(S(O)), 0)
@@ -341,9 +341,9 @@ Partial Module BoxPlotModule
             O = O + 1
             Density.ShowBorder = CInt(ColorConversion.ToDouble2(S(O)))
             O = O + 1
-            Density.Border.ReadPrivate(S(O))
+            Density.Border.Parse(S(O))
             O = O + 1
-            Density.Fill.ReadPrivate(S(O))
+            Density.Fill.ParseText(S(O))
 
             '++++++++++++++++ Error Bar plot ++++++++++++++++
             O = O + 1
@@ -377,13 +377,13 @@ Partial Module BoxPlotModule
             O = O + 1
             ErrBar.ShowSymbol = CInt(ColorConversion.ToDouble2(S(O)))
             O = O + 1
-            ErrBar.Border.ReadPrivate(S(O))
+            ErrBar.Border.Parse(S(O))
             O = O + 1
-            ErrBar.Fill.ReadPrivate(S(O))
+            ErrBar.Fill.ParseText(S(O))
             O = O + 1
-            ErrBar.Line.ReadPrivate(S(O))
+            ErrBar.Line.Parse(S(O))
             O = O + 1
-            ErrBar.Sym.ReadPrivate(S(O))
+            ErrBar.Sym.Deserialize(S(O))
             O = O + 1
             HP.ReadPrivate(S(O))
             ' These eight fields exist only when the error-bar file version is 1 or more. Older
@@ -398,7 +398,7 @@ Partial Module BoxPlotModule
                 O = O + 1
                 ErrBar.RawDataPercentJitter = CInt(ColorConversion.ToDouble2(S(O)))
                 O = O + 1
-                ErrBar.RawSym.ReadPrivate(S(O))
+                ErrBar.RawSym.Deserialize(S(O))
                 O = O + 1
                 ErrBar.ErrorBarTypeMedian = CInt(ColorConversion.ToDouble2(S(O)))
                 O = O + 1

@@ -128,8 +128,8 @@ Namespace Charting
 
                         legendFill.BrushType = 2
 
-                        Call LineRenderer.DrawFill(plot.GradientTransparency, legendFill, plot.GradientLegend.Left, plot.GradientLegend.Left + plot.GradientLegend.Width, gradTop, gradBottom, gr)
-                        If plot.GradientLegend.ShowFrame Then Call LineRenderer.DrawFrame(plot.GradientLegend.Line, plot.GradientLegend.Left, plot.GradientLegend.Left + plot.GradientLegend.Width, gradTop, gradBottom, gr)
+                        Call LineRenderer.FillLegendArea(plot.GradientTransparency, legendFill, plot.GradientLegend.Left, plot.GradientLegend.Left + plot.GradientLegend.Width, gradTop, gradBottom, gr)
+                        If plot.GradientLegend.ShowFrame Then Call LineRenderer.DrawLegendFrame(plot.GradientLegend.Line, plot.GradientLegend.Left, plot.GradientLegend.Left + plot.GradientLegend.Width, gradTop, gradBottom, gr)
 
                         If plot.GradientLegend.ShowLabels Then
                             For labelIndex = 1 To plot.GradientLegend.NumGradientLabels
@@ -150,7 +150,7 @@ Namespace Charting
                                 ' gradTop.
                                 labelFraction = (plot.GradientLegend.GradientLabelValues(labelIndex) - minZ) / (maxZ - minZ)
                                 labelY = gradBottom + labelFraction * (gradTop - gradBottom)
-                                Call AxisRangeCalculator.GetScaledTextMaxSize(plot.GradientLegend.Label, plot.GradientLegend.LabelMaxLength, plot.GradientLegend.LabelMaxHeight, plot.GradientLegend.LabelLeft, labelY, 1, gr)
+                                Call AxisRangeCalculator.DrawText(plot.GradientLegend.Label, plot.GradientLegend.LabelMaxLength, plot.GradientLegend.LabelMaxHeight, plot.GradientLegend.LabelLeft, labelY, 1, gr)
                             Next labelIndex
                         End If
 
@@ -160,7 +160,7 @@ Namespace Charting
                             Else
                                 plot.GradientLegend.Title.Rotation(0) = 0
                             End If
-                            Call ChartHelpers.DrawScaledText(plot.GradientLegend.TitleLeft, plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.GradientLegend.Title, gr)
+                            Call ChartHelpers.DrawTitle(plot.GradientLegend.TitleLeft, plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.GradientLegend.Title, gr)
                         End If
                     End If
                 End With
@@ -402,8 +402,8 @@ Namespace Charting
                 legendRight = plot.Legend.Left + plot.Legend.Width
                 legendBottom = plot.Legend.Top + plot.Legend.Height
 
-                If plot.Legend.ShowFill Then Call LineRenderer.DrawFill(plot.Legend.Transparency, plot.Legend.Fill, legendLeft, legendRight, plot.Legend.Top, legendBottom, gr)
-                If plot.Legend.ShowFrame Then Call LineRenderer.DrawFrame(plot.Legend.Frame, legendLeft, legendRight, plot.Legend.Top, legendBottom, gr)
+                If plot.Legend.ShowFill Then Call LineRenderer.FillLegendArea(plot.Legend.Transparency, plot.Legend.Fill, legendLeft, legendRight, plot.Legend.Top, legendBottom, gr)
+                If plot.Legend.ShowFrame Then Call LineRenderer.DrawLegendFrame(plot.Legend.Frame, legendLeft, legendRight, plot.Legend.Top, legendBottom, gr)
                 ' Sections are laid out before the entries are drawn, and both use stage 3.
                 Call LegendLayout.LayoutLegendSections(3, plot.Legend, gr)
                 ' draw data in legend
@@ -431,7 +431,7 @@ Namespace Charting
                     Case 2 'line
                         Call LegendLayout.DrawVerticalLabels(stage, plot.NumLines, plot.Legend, plot.ExtraLines, plot.Line, gr)
                     Case 3 'text list
-                        Call LegendLayout.DrawLegendExtraSymbols(stage, plot.Legend, plot.ExtraSymbols, gr)
+                        Call LegendLayout.DrawExtraSymbolEntries(stage, plot.Legend, plot.ExtraSymbols, gr)
                 End Select
             Next k
         End Sub
@@ -475,7 +475,7 @@ Namespace Charting
                         ' use the custom label for legend
                         labelText = legend.GLab(groupIndex).TxT.Text
                     End If
-                    Call LegendLayout.DrawLegendGroupEntry(0, stage, groupIndex, entryId, labelText, groupIndex = firstShown, groupIndex = lastShown, legend, lineFormat, gr)
+                    Call LegendLayout.DrawLegendEntry(0, stage, groupIndex, entryId, labelText, groupIndex = firstShown, groupIndex = lastShown, legend, lineFormat, gr)
                 End If 'end of show
             Next k ' end of group
         End Sub
@@ -507,8 +507,8 @@ Namespace Charting
         Friend Sub UpdateAxisVisibility(ByRef plot As ContourPlotType)
             ' Axis(3) decides ShowAxis(0) and ShowAxis(1); Axis(0) decides ShowAxis(3) and
             ' ShowAxis(2), in that argument order.
-            Call ChartAxisHelpers.SetAxisVisibility(plot.Axis(3).Line.Active, plot.Axis(3).Ref.Active, plot.Meta.ShowAxis(0), plot.Meta.ShowAxis(1))
-            Call ChartAxisHelpers.SetAxisVisibility(plot.Axis(0).Line.Active, plot.Axis(0).Ref.Active, plot.Meta.ShowAxis(3), plot.Meta.ShowAxis(2))
+            Call ChartAxisHelpers.DoubleLineAxisAdj(plot.Axis(3).Line.Active, plot.Axis(3).Ref.Active, plot.Meta.ShowAxis(0), plot.Meta.ShowAxis(1))
+            Call ChartAxisHelpers.DoubleLineAxisAdj(plot.Axis(0).Line.Active, plot.Axis(0).Ref.Active, plot.Meta.ShowAxis(3), plot.Meta.ShowAxis(2))
         End Sub
 
         ' Interpolates the data onto a grid of XSlices x YSlices cells by inverse distance weighting.

@@ -153,7 +153,7 @@ Partial Module ContourRenderer
             End If
 
             ' Graph the contour lines on the graph
-            LineRenderer.GraphColor(0, Contour.ContourSettings.Items(II).Level, _
+            LineRenderer.LineGroupSegments(0, Contour.ContourSettings.Items(II).Level, _
                 Contour.ContourLines.Line, N, TP, XYMinMax, Contour.Meta, GraphDevice)
         Next II
     End Sub
@@ -242,11 +242,11 @@ Partial Module ContourRenderer
                 ' Automatic decimals come from the Z axis range, so every contour label shares the
                 ' same number of decimals.
                 If R.Format.DecimalsAuto Then
-                    LineRenderer.Make_NumDecimals(ZAxis.Ref.Minimum, ZAxis.Ref.Maximum, R.Format)
+                    LineRenderer.SetAutoDecimals(ZAxis.Ref.Minimum, ZAxis.Ref.Maximum, R.Format)
                 Else
                     R.Format.NumDecimals = R.Format.NumCustomDecimals
                 End If
-                R.Format.Make_OutNumberFormatString()
+                R.Format.BuildFormatStrings()
                 TempStr = Format(ContourVal, R.Format.OutNumberFormatString)
                 T.Text = TempStr
                 TextMeasurer.MeasureText(T, LenX, LenY, GraphDevice)
@@ -347,7 +347,7 @@ Partial Module ContourRenderer
                     Next MM
 
                     ' Fill the contour region on the graph
-                    LineRenderer.GraphFill(0, 0, _
+                    LineRenderer.FillPolygon(0, 0, _
                         Contour.ContourLines.Line.Group(Contour.ContourSettings.Items(JJ).Level).Fill, _
                         N, TP, XYMinMax, GraphDevice)
 

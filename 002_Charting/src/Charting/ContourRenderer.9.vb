@@ -36,16 +36,16 @@ Partial Module ContourRenderer
             ' TString(0) is never read.
             iField = 0
 
-            ChartHelpers.InitAxes(3, Axis)
+            ChartHelpers.InitializeAxes(3, Axis)
             ' Each grid line array holds exactly two entries, matching the four fixed grid line
             ' fields read below.
             ReDim GridLine1(1)
             ReDim GridLine2(1)
 
-            Legend.Clear()
+            Legend.Initialize()
             Labs.Clear()
-            Dim TPD As Object = PlotData.Clear()
-            Meta.Clear()
+            PlotData.Initialize()
+            Meta.Initialize()
             iField = iField + 1
             Version = CInt(ColorConversion.ToDouble2(TString(iField)))
             iField = iField + 1

@@ -65,7 +65,7 @@ Friend Sub RenderContour( _
 
 
   ' Define the meta file
-  MakeMeta(e.Meta, e.PlotData)
+  e.Meta.SetOrientation(e.PlotData.Orientation)
 
   ' Fix up metafile name
   If FileHelpers.TextLength(d.SPL.MetaFileName) <> 0 Then
@@ -264,10 +264,10 @@ Friend Sub RenderContour( _
       e.Meta.Min(e.Meta.iY) = e.Axis(0).Ref.Minimum
 
       'Determine vertical and horizontal title parameters
-      LineRenderer.SetVEndTitles(e.Axis(0), gr, 0.0)
-      LineRenderer.SetVEndTitles(e.Axis(1), gr, 0.0)
-      LineRenderer.SetVEndTitles(e.Axis(3), gr, 0.0)
-      LineRenderer.SetVEndTitles(e.Axis(2), gr, 0.0)
+      LineRenderer.FindAxisOrigin(e.Axis(0), gr, 0.0)
+      LineRenderer.FindAxisOrigin(e.Axis(1), gr, 0.0)
+      LineRenderer.FindAxisOrigin(e.Axis(3), gr, 0.0)
+      LineRenderer.FindAxisOrigin(e.Axis(2), gr, 0.0)
 
 
       ' Compute the contour lines
@@ -308,11 +308,11 @@ Friend Sub RenderContour( _
           e.GradientLegend.LabelMaxLength = 0
           e.GradientLegend.LabelMaxHeight = 0
           If e.GradientLegend.LabelFormat.DecimalsAuto Then
-            Call LineRenderer.Auto_Format(LabelStartVal, LabelEndVal, e.GradientLegend.LabelFormat)
+            Call LineRenderer.SetAutoDecimals(LabelStartVal, LabelEndVal, e.GradientLegend.LabelFormat)
           Else
             e.GradientLegend.LabelFormat.NumDecimals = e.GradientLegend.LabelFormat.NumCustomDecimals
           End If
-          e.GradientLegend.LabelFormat.BuildFormatString()
+          e.GradientLegend.LabelFormat.BuildFormatStrings()
 
           For i = 1 To NumMXCoarse
 
@@ -336,11 +336,11 @@ Friend Sub RenderContour( _
       Dim MaxV As Double = e.ZAxis.Ref.Maximum
 
       If e.LegendValueFormat.DecimalsAuto Then
-        Call LineRenderer.Auto_Format(MinV, MaxV, e.LegendValueFormat)
+        Call LineRenderer.SetAutoDecimals(MinV, MaxV, e.LegendValueFormat)
       Else
         e.LegendValueFormat.NumDecimals = e.LegendValueFormat.NumCustomDecimals
       End If
-      e.LegendValueFormat.BuildFormatString()
+      e.LegendValueFormat.BuildFormatStrings()
 
       For i = 1 To e.PlotData.NumGroups
 
@@ -351,7 +351,7 @@ Friend Sub RenderContour( _
       Next i
 
       ' Format the extra lines
-      AxisRangeCalculator.ExtraLineRefDrawing(e.NumExtraLines, _
+      AxisRangeCalculator.InitExtraLines(e.NumExtraLines, _
                           e.ExtraLines, _
                           e.ExtraLineAddEnds, _
                           e.GridLine1(0), _
@@ -359,7 +359,7 @@ Friend Sub RenderContour( _
                           e.GridLine1(1), _
                           e.GridLine2(1))
 
-      LegendLayout.SetNumLegendEntries(e.PlotData.NumGroups, e.Legend)
+      LegendLayout.UpdateLegendVisibility(e.PlotData.NumGroups, False, e.Legend)
 
       LegendLayout.LayoutLegendSections(1, e.Legend, gr)
       DrawLegendEntries(1, e, gr)
@@ -381,12 +381,12 @@ Friend Sub RenderContour( _
 
       ' Draw the background fill
       If e.PlotData.ShowBackgroundFill Then
-        LineRenderer.DrawFillPts(e.PlotData.BackgroundTransparency, e.PlotData.BackgroundFill, 0, e.Meta.RightEdge, 0, e.Meta.Bottom, gr)
+        LineRenderer.FillLegendArea(e.PlotData.BackgroundTransparency, e.PlotData.BackgroundFill, 0, e.Meta.RightEdge, 0, e.Meta.Bottom, gr)
       End If
 
       ' Draw the background box
       If e.PlotData.ShowBackgroundFrame Then
-        LineRenderer.DrawFrame(e.PlotData.BackgroundFrame, 0, e.Meta.RightEdge, 0, e.Meta.Bottom, gr)
+        LineRenderer.DrawLegendFrame(e.PlotData.BackgroundFrame, 0, e.Meta.RightEdge, 0, e.Meta.Bottom, gr)
       End If
 
 
@@ -396,7 +396,7 @@ Friend Sub RenderContour( _
       y1 = e.Meta.AxisLoc(2) - e.Meta.iExtend(3)
       y2 = e.Meta.AxisLoc(3) + e.Meta.iExtend(2)
       If e.PlotData.ShowInteriorFill Then
-        LineRenderer.DrawFillPts(e.PlotData.InteriorTransparency, e.PlotData.InteriorFill, x1, x2, y1, y2, gr)
+        LineRenderer.FillLegendArea(e.PlotData.InteriorTransparency, e.PlotData.InteriorFill, x1, x2, y1, y2, gr)
       End If
 
       ' Determine the intercept and slope of the axis scales
@@ -430,15 +430,15 @@ Friend Sub RenderContour( _
         Exit Sub
       End If
 
-      LineRenderer.AxisToPix(-1, e.Axis(0), e.Meta, gr)
-      LineRenderer.AxisToPix(-1, e.Axis(1), e.Meta, gr)
-      LineRenderer.AxisToPix(-1, e.Axis(2), e.Meta, gr)
-      LineRenderer.AxisToPix(-1, e.Axis(3), e.Meta, gr)
+      LineRenderer.DrawAxisPart(-1, e.Axis(0), e.Meta, gr)
+      LineRenderer.DrawAxisPart(-1, e.Axis(1), e.Meta, gr)
+      LineRenderer.DrawAxisPart(-1, e.Axis(2), e.Meta, gr)
+      LineRenderer.DrawAxisPart(-1, e.Axis(3), e.Meta, gr)
 
 
       ' inds maps each order slot to a plot element code, and the draw loop below reads it through
       ' e.Order.
-      AxisRangeCalculator.SortMajorMinor(0, NumInds, inds)
+      AxisRangeCalculator.GetPaintOrder(0, NumInds, inds)
 
 
       ' Draw each plot element in order
@@ -460,19 +460,19 @@ Friend Sub RenderContour( _
 
           Case Is = _Plot_Order.Horizontal_Reference_Box
             If e.Axis(2).Ref.Active Then
-              AxisGeometry.MidPtRef(e.Axis(2), gr)
+              AxisGeometry.DrawTickLabels(e.Axis(2), gr)
             End If
             If e.Axis(3).Ref.Active Then
-              AxisGeometry.MidPtRef(e.Axis(3), gr)
+              AxisGeometry.DrawTickLabels(e.Axis(3), gr)
             End If
 
           Case Is = _Plot_Order.Horizontal_Reference_Line
             ' Only the value 1 turns a reference line on.
             If e.Axis(2).Line.Active = 1 Then
-              LineRenderer.AxisToPix(4, e.Axis(2), e.Meta, gr)
+              LineRenderer.DrawAxisPart(4, e.Axis(2), e.Meta, gr)
             End If
             If e.Axis(3).Line.Active = 1 Then
-              LineRenderer.AxisToPix(4, e.Axis(3), e.Meta, gr)
+              LineRenderer.DrawAxisPart(4, e.Axis(3), e.Meta, gr)
             End If
 
 
@@ -489,7 +489,7 @@ Friend Sub RenderContour( _
             End If
 
             If MajMnrLabReference Then
-              LineRenderer.AxisToPix(6, e.Axis(2), e.Meta, gr)
+              LineRenderer.DrawAxisPart(6, e.Axis(2), e.Meta, gr)
             End If
 
 
@@ -502,7 +502,7 @@ Friend Sub RenderContour( _
               MajMnrLabReference = True
             End If
 
-            LineRenderer.AxisToPix(6, e.Axis(3), e.Meta, gr)
+            LineRenderer.DrawAxisPart(6, e.Axis(3), e.Meta, gr)
 
 
           Case Is = _Plot_Order.Horizontal_Grid_Lines
@@ -515,7 +515,7 @@ Friend Sub RenderContour( _
             End If
 
             If MajMnrLabReference Then
-              LineRenderer.AxisToPix(2, e.Axis(2), e.Meta, gr)
+              LineRenderer.DrawAxisPart(2, e.Axis(2), e.Meta, gr)
             End If
 
             ' Axis 3 grid lines are considered only when axis 2 has neither major nor minor grid
@@ -529,7 +529,7 @@ Friend Sub RenderContour( _
               End If
 
               If MajMnrLabReference Then
-                LineRenderer.AxisToPix(2, e.Axis(3), e.Meta, gr)
+                LineRenderer.DrawAxisPart(2, e.Axis(3), e.Meta, gr)
               End If
             End If
 
@@ -537,19 +537,19 @@ Friend Sub RenderContour( _
 
           Case Is = _Plot_Order.Vertical_Reference_Box
             If e.Axis(0).Ref.Active Then
-              AxisGeometry.MidPtRef(e.Axis(0), gr)
+              AxisGeometry.DrawTickLabels(e.Axis(0), gr)
             End If
 
             If e.Axis(1).Ref.Active Then
-              AxisGeometry.MidPtRef(e.Axis(1), gr)
+              AxisGeometry.DrawTickLabels(e.Axis(1), gr)
             End If
 
           Case Is = _Plot_Order.Vertical_Reference_Line
             If e.Axis(0).Line.Active = 1 Then
-              LineRenderer.AxisToPix(7, e.Axis(0), e.Meta, gr)
+              LineRenderer.DrawAxisPart(7, e.Axis(0), e.Meta, gr)
             End If
             If e.Axis(1).Line.Active = 1 Then
-              LineRenderer.AxisToPix(7, e.Axis(1), e.Meta, gr)
+              LineRenderer.DrawAxisPart(7, e.Axis(1), e.Meta, gr)
             End If
 
           Case Is = _Plot_Order.Vertical_Tick_Marks
@@ -563,7 +563,7 @@ Friend Sub RenderContour( _
             End If
 
             If MajMnrLabReference Then
-              LineRenderer.AxisToPix(9, e.Axis(0), e.Meta, gr)
+              LineRenderer.DrawAxisPart(9, e.Axis(0), e.Meta, gr)
             End If
 
             MajMnrLabReference = False
@@ -571,7 +571,7 @@ Friend Sub RenderContour( _
             If e.Axis(1).TickMinor.Active <> 0 Then MajMnrLabReference = True
 
             If MajMnrLabReference Then
-              LineRenderer.AxisToPix(9, e.Axis(1), e.Meta, gr)
+              LineRenderer.DrawAxisPart(9, e.Axis(1), e.Meta, gr)
             End If
 
           Case Is = _Plot_Order.Vertical_Grid_Lines
@@ -584,7 +584,7 @@ Friend Sub RenderContour( _
             End If
 
             If MajMnrLabReference Then
-              LineRenderer.AxisToPix(3, e.Axis(0), e.Meta, gr)
+              LineRenderer.DrawAxisPart(3, e.Axis(0), e.Meta, gr)
             End If
 
             ' Same rule for the vertical pair: axis 1 grid lines are considered only when axis 0
@@ -598,7 +598,7 @@ Friend Sub RenderContour( _
               End If
 
               If MajMnrLabReference Then
-                LineRenderer.AxisToPix(3, e.Axis(1), e.Meta, gr)
+                LineRenderer.DrawAxisPart(3, e.Axis(1), e.Meta, gr)
               End If
             End If
 
@@ -641,7 +641,7 @@ Friend Sub RenderContour( _
 
             ' Horizontal titles are placed using the axis span and the plot bounds in iPlot. The
             ' axis labels below pass the axis span for both.
-            ChartHelpers.SingleTitleScreenPrintCalc(e.Meta.AxisLoc(0), _
+            ChartHelpers.PlaceTitle(e.Meta.AxisLoc(0), _
                                        e.Meta.AxisLoc(1), _
                                        e.Meta.iPlot(0), _
                                        e.Meta.iPlot(1), _
@@ -649,7 +649,7 @@ Friend Sub RenderContour( _
                                        2, _
                                        e.Labs.Title1(2), gr)
 
-            ChartHelpers.SingleTitleScreenPrintCalc(e.Meta.AxisLoc(0), _
+            ChartHelpers.PlaceTitle(e.Meta.AxisLoc(0), _
                                        e.Meta.AxisLoc(1), _
                                        e.Meta.iPlot(0), _
                                        e.Meta.iPlot(1), _
@@ -658,7 +658,7 @@ Friend Sub RenderContour( _
                                        e.Labs.Title2(2), gr)
 
 
-            ChartHelpers.SingleTitleScreenPrintCalc(e.Meta.AxisLoc(0), _
+            ChartHelpers.PlaceTitle(e.Meta.AxisLoc(0), _
                                        e.Meta.AxisLoc(1), _
                                        e.Meta.iPlot(0), _
                                        e.Meta.iPlot(1), _
@@ -666,7 +666,7 @@ Friend Sub RenderContour( _
                                        3, _
                                        e.Labs.Title1(3), gr)
 
-            ChartHelpers.SingleTitleScreenPrintCalc(e.Meta.AxisLoc(0), _
+            ChartHelpers.PlaceTitle(e.Meta.AxisLoc(0), _
                                        e.Meta.AxisLoc(1), _
                                        e.Meta.iPlot(0), _
                                        e.Meta.iPlot(1), _
@@ -675,26 +675,26 @@ Friend Sub RenderContour( _
                                        e.Labs.Title2(3), gr)
 
 
-            ChartHelpers.DoubleTitleScreenPrint(e.Meta.Title1(0), _
+            ChartHelpers.DrawTitle(e.Meta.Title1(0), _
                                    e.Meta.AxisLoc(2), _
                                    e.Meta.AxisLoc(3), _
                                    0, _
                                    e.Labs.Title1(0), gr)
 
-            ChartHelpers.DoubleTitleScreenPrint(e.Meta.Title2(0), _
+            ChartHelpers.DrawTitle(e.Meta.Title2(0), _
                                    e.Meta.AxisLoc(2), _
                                    e.Meta.AxisLoc(3), _
                                    0, _
                                    e.Labs.Title2(0), gr)
 
 
-            ChartHelpers.DoubleTitleScreenPrint(e.Meta.Title1(1), _
+            ChartHelpers.DrawTitle(e.Meta.Title1(1), _
                                    e.Meta.AxisLoc(2), _
                                    e.Meta.AxisLoc(3), _
                                    1, _
                                    e.Labs.Title1(1), gr)
 
-            ChartHelpers.DoubleTitleScreenPrint(e.Meta.Title2(1), _
+            ChartHelpers.DrawTitle(e.Meta.Title2(1), _
                                    e.Meta.AxisLoc(2), _
                                    e.Meta.AxisLoc(3), _
                                    1, _
@@ -703,7 +703,7 @@ Friend Sub RenderContour( _
           Case Is = _Plot_Order.Axis_Labels
 
 
-            ChartHelpers.SingleTitleScreenPrintCalc(e.Meta.AxisLoc(0), _
+            ChartHelpers.PlaceTitle(e.Meta.AxisLoc(0), _
                                        e.Meta.AxisLoc(1), _
                                        e.Meta.AxisLoc(0), _
                                        e.Meta.AxisLoc(1), _
@@ -712,7 +712,7 @@ Friend Sub RenderContour( _
                                        e.Axis(2).Label, gr)
 
 
-            ChartHelpers.SingleTitleScreenPrintCalc(e.Meta.AxisLoc(0), _
+            ChartHelpers.PlaceTitle(e.Meta.AxisLoc(0), _
                                        e.Meta.AxisLoc(1), _
                                        e.Meta.AxisLoc(0), _
                                        e.Meta.AxisLoc(1), _
@@ -720,14 +720,14 @@ Friend Sub RenderContour( _
                                        3, _
                                        e.Axis(3).Label, gr)
 
-            ChartHelpers.DoubleTitleScreenPrint(e.Meta.AxisLabelLoc(0), _
+            ChartHelpers.DrawTitle(e.Meta.AxisLabelLoc(0), _
                                    e.Meta.AxisLoc(2), _
                                    e.Meta.AxisLoc(3), _
                                    0, _
                                    e.Axis(0).Label, gr)
 
 
-            ChartHelpers.DoubleTitleScreenPrint(e.Meta.AxisLabelLoc(1), _
+            ChartHelpers.DrawTitle(e.Meta.AxisLabelLoc(1), _
                                    e.Meta.AxisLoc(2), _
                                    e.Meta.AxisLoc(3), _
                                    1, _
@@ -751,25 +751,25 @@ Friend Sub RenderContour( _
   End Using
 
   ' Reached only after the draw loop completes. Covers the same labels built before drawing.
-  ChartHelpers.TitleFormatFinal(e.Axis(2).Label)
-  ChartHelpers.TitleFormatFinal(e.Axis(3).Label)
-  ChartHelpers.TitleFormatFinal(e.Axis(0).Label)
-  ChartHelpers.TitleFormatFinal(e.Axis(1).Label)
-  ChartHelpers.TitleFormatFinal(e.Labs.Title1(2))
-  ChartHelpers.TitleFormatFinal(e.Labs.Title2(2))
-  ChartHelpers.TitleFormatFinal(e.Labs.Title1(3))
-  ChartHelpers.TitleFormatFinal(e.Labs.Title2(3))
-  ChartHelpers.TitleFormatFinal(e.Labs.Title1(0))
-  ChartHelpers.TitleFormatFinal(e.Labs.Title2(0))
-  ChartHelpers.TitleFormatFinal(e.Labs.Title1(1))
-  ChartHelpers.TitleFormatFinal(e.Labs.Title2(1))
-  ChartHelpers.TitleFormatFinal(e.GradientLegend.Title) ' & Gradient title
+  ChartHelpers.ClearLabelText(e.Axis(2).Label)
+  ChartHelpers.ClearLabelText(e.Axis(3).Label)
+  ChartHelpers.ClearLabelText(e.Axis(0).Label)
+  ChartHelpers.ClearLabelText(e.Axis(1).Label)
+  ChartHelpers.ClearLabelText(e.Labs.Title1(2))
+  ChartHelpers.ClearLabelText(e.Labs.Title2(2))
+  ChartHelpers.ClearLabelText(e.Labs.Title1(3))
+  ChartHelpers.ClearLabelText(e.Labs.Title2(3))
+  ChartHelpers.ClearLabelText(e.Labs.Title1(0))
+  ChartHelpers.ClearLabelText(e.Labs.Title2(0))
+  ChartHelpers.ClearLabelText(e.Labs.Title1(1))
+  ChartHelpers.ClearLabelText(e.Labs.Title2(1))
+  ChartHelpers.ClearLabelText(e.GradientLegend.Title) ' & Gradient title
 
   For fi = 1 To e.Labs.NumComments
-    ChartHelpers.TitleFormatFinal(e.Labs.Comments(fi))
+    ChartHelpers.ClearLabelText(e.Labs.Comments(fi))
   Next fi
-  ChartHelpers.TitleFormatFinal(e.Legend.Label)
-  ChartHelpers.TitleFormatFinal(e.Legend.Label2)
+  ChartHelpers.ClearLabelText(e.Legend.Label)
+  ChartHelpers.ClearLabelText(e.Legend.Label2)
 
 End Sub
 

@@ -77,7 +77,7 @@ Partial Module KMPlotHelpers
 									' group.
 									If refValues(refIdx) > lineData(groupIdx).XYData(lineData(groupIdx).NumDataPoints).X Then Continue For
 
-									If Not LineRenderer.UseThisData(refValues(refIdx), lineData(groupIdx).XYData(pointIdx).Y, plot.Meta) Then
+									If Not LineRenderer.IsInPlotArea(refValues(refIdx), lineData(groupIdx).XYData(pointIdx).Y, plot.Meta) Then
 										' When this point is rejected, the group gets no line for
 										' this value; earlier steps are not tried.
 										Exit For
@@ -175,7 +175,7 @@ Partial Module KMPlotHelpers
 
 									If isMatch Then
 
-										If Not LineRenderer.UseThisData(lineData(vGroupIdx).XYData(vPointIdx).X, refValues(vRefIdx), plot.Meta) Then
+										If Not LineRenderer.IsInPlotArea(lineData(vGroupIdx).XYData(vPointIdx).X, refValues(vRefIdx), plot.Meta) Then
 											Exit For
 										End If
 
@@ -271,12 +271,12 @@ Partial Module KMPlotHelpers
 							axisMin = yAxis.Ref.Minimum
 							axisMax = yAxis.Ref.Maximum
 					End Select
-					LineRenderer.SetAutoNumberDecimals(axisMin, axisMax, refVals.Format)
+					LineRenderer.SetAutoDecimals(axisMin, axisMax, refVals.Format)
 				Else
 					refVals.Format.NumDecimals = refVals.Format.NumCustomDecimals
 				End If
 				' Must run after NumDecimals is set so the format string reflects it.
-				refVals.Format.SetNumberFormat()
+				refVals.Format.BuildFormatStrings()
 				labelText = Format(value, refVals.Format.OutNumberFormatString)
 			End If
 			label.Text = labelText

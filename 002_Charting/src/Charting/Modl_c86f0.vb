@@ -25,7 +25,7 @@ Partial Public Structure BarChartStructure
 			Me.OtherValue = StringTable2.GetText(5584)
 			Me.OtherLabel = StringTable2.GetText(404010)
 			' Axis indices 0 to 3 are used below.
-			ChartHelpers.InitializeArrays(3, Me.Axis)
+			ChartHelpers.InitializeAxes(3, Me.Axis)
 
 			' Each grid-line array has two entries. Index 1 is set up as a horizontal line and
 			' index 0 as a vertical line.
@@ -33,10 +33,10 @@ Partial Public Structure BarChartStructure
 			ReDim Me.GridLine2(1)
 
 
-      Legend.Reset()
+      Legend.Initialize()
 			Labs.Reset()
-			PD.Reset()
-			Meta.Reset()
+			PD.Initialize()
+			Meta.Initialize()
 			Ex.Version = 0
 			Ex.Custom = 0
 
@@ -83,8 +83,8 @@ Partial Public Structure BarChartStructure
 			PD.ShowInteriorFill = 1
 			' The connect lines get their style here but stay hidden until the flags below are
 			' turned on.
-			LineRenderer.SetLineDefaults(_LineDirection.Vertical, Color.Black, BarS.ConnectBetweenMeans)
-			LineRenderer.SetLineDefaults(_LineDirection.Vertical, Color.Black, BarS.ConnectWithinMeans)
+			LineRenderer.InitializeLine(_LineDirection.Vertical, Color.Black, BarS.ConnectBetweenMeans)
+			LineRenderer.InitializeLine(_LineDirection.Vertical, Color.Black, BarS.ConnectWithinMeans)
 			BarS.ShowConnectBetweenMeans = 0
 			BarS.ShowConnectWithinMeans = 0
 			' NumSyms sizes the legend group arrays further down, so it must be assigned before
@@ -97,8 +97,8 @@ Partial Public Structure BarChartStructure
 			PD.Margin(0) = 12
 			PD.Margin(1) = 30
 
-			DataLabelFormat.Initialize(0)
-			DataLabelFormatPct.Initialize(2)
+			DataLabelFormat.ResetDefaults(0)
+			DataLabelFormatPct.ResetDefaults(2)
 			DataLabelPosition = 0
 
 			DataLabel.InitializeText(0, "")
@@ -127,7 +127,7 @@ Partial Public Structure BarChartStructure
 			Legend.Frame.Initialize(_ObjectNumType.One, _LineDirection.Diagonal, 1, Color.Blue)
 			Legend.FrameAddEnds.Initialize(0)
 			' The default legend title depends on NumFactors, which must already be set.
-			sTitle = StorageHelper.DefaultGroupLabelsTrim(NumFactors, StringTable2.GetText(531658), StringTable2.GetText(531665))
+			sTitle = StorageHelper.SelectByFactorCount(NumFactors, StringTable2.GetText(531658), StringTable2.GetText(531665))
 			Legend.Label.InitializeLegendLabel(1, sTitle)
 			Legend.Label.SetFontPtr(5)
 			Legend.Label2.InitializeLegendLabel(0, StringTable2.GetText(24828))
@@ -355,7 +355,7 @@ Partial Public Structure BarChartStructure
           .Ref.Label.SetFontPtr(3)
           .Ref.Label.SetFontPtr(4)
 
-          .Ref.Format.Initialize(0)
+          .Ref.Format.ResetDefaults(0)
           .Ref.Characters = 8
           .Ref.NumRefs = 0
           ' With NumRefs = 0, each array holds one placeholder entry, at index 0.
@@ -401,7 +401,7 @@ Partial Public Structure BarChartStructure
           .Ref.Label.SetFontPtr(4)
           .Ref.Label.SetFontPtr(3)
 
-          .Ref.Format.Initialize(0)
+          .Ref.Format.ResetDefaults(0)
           .Ref.Characters = 8
           .Ref.NumRefs = 0
           ReDim .Ref.RefValue(.Ref.NumRefs)
@@ -468,9 +468,9 @@ Partial Public Structure BarChartStructure
 
 			End Select
 
-      LineRenderer.SetLineDefaults(_LineDirection.Vertical, Color.Black, sBarStruc.Border)
+      LineRenderer.InitializeLine(_LineDirection.Vertical, Color.Black, sBarStruc.Border)
 
-			LineRenderer.SetLineDefaults(_LineDirection.Vertical, Color.Blue, sBarStruc.Line)
+			LineRenderer.InitializeLine(_LineDirection.Vertical, Color.Blue, sBarStruc.Line)
 
 			' Dot kinds with a single factor use one base fill and symbol format for all groups.
 			' With more factors, or with bar kinds, each group gets its own format.

@@ -65,7 +65,7 @@ Friend Module ParetoChartRenderer
 
         chart.MFName = source.SPL.MetaFileName
         chart.Meta.SetOrientation(chart.PD.Orientation)
-        chart.PD.ApplyDefaults()
+        chart.PD.Reset()
 
         ' These position indices stay fixed for both orientations: 0 low vertical, 1 high
         ' vertical, 2 high horizontal, 3 low horizontal. The role indices in Meta (HiGrp, LoNum
@@ -376,8 +376,8 @@ Friend Module ParetoChartRenderer
                 ' bars is trimmed to the bars in use. SetBarValues reads indices 1 to PD.N, which
                 ' equals barCount.
                 ReDim Preserve bars(barCount)
-                ChartAxisHelpers.SyncAxisVisibility(chart.Axis(chart.Meta.LoGrp).Line.Active, chart.Axis(chart.Meta.LoGrp).Ref.Active, chart.Meta.ShowAxis(chart.Meta.LoNum), chart.Meta.ShowAxis(chart.Meta.HiNum))
-                ChartAxisHelpers.SyncAxisVisibility(chart.Axis(chart.Meta.LoNum).Line.Active, chart.Axis(chart.Meta.LoNum).Ref.Active, chart.Meta.ShowAxis(chart.Meta.LoGrp), chart.Meta.ShowAxis(chart.Meta.HiGrp))
+                ChartAxisHelpers.DoubleLineAxisAdj(chart.Axis(chart.Meta.LoGrp).Line.Active, chart.Axis(chart.Meta.LoGrp).Ref.Active, chart.Meta.ShowAxis(chart.Meta.LoNum), chart.Meta.ShowAxis(chart.Meta.HiNum))
+                ChartAxisHelpers.DoubleLineAxisAdj(chart.Axis(chart.Meta.LoNum).Line.Active, chart.Axis(chart.Meta.LoNum).Ref.Active, chart.Meta.ShowAxis(chart.Meta.LoGrp), chart.Meta.ShowAxis(chart.Meta.HiGrp))
 
                 chart.PD.LogScale(xIndex) = chart.Axis(chart.Meta.HiGrp).Scale
                 chart.PD.LogScale(yIndex) = chart.Axis(chart.Meta.LoNum).Scale
@@ -416,16 +416,16 @@ Friend Module ParetoChartRenderer
                 chart.Meta.Min(yIndex) = chart.Axis(chart.Meta.LoNum).Ref.Minimum
 
                 labelText = ""
-                LineRenderer.SetupAxis(chart.Axis(chart.Meta.LoNum), canvas, 0.0#)
+                LineRenderer.FindAxisOrigin(chart.Axis(chart.Meta.LoNum), canvas, 0.0#)
                 Select Case chart.AxisScale
                     Case _ParetoScale.Individual
                         secondaryMax = chart.Axis(chart.Meta.HiNum).Ref.Maximum
                     Case _ParetoScale.Cumulative
                         secondaryMax = numMax
                 End Select
-                LineRenderer.SetupAxis(chart.Axis(chart.Meta.HiNum), canvas, secondaryMax)
-                LineRenderer.SetupAxis(chart.Axis(chart.Meta.LoGrp), canvas, 0.0#)
-                LineRenderer.SetupAxis(chart.Axis(chart.Meta.HiGrp), canvas, 0.0#)
+                LineRenderer.FindAxisOrigin(chart.Axis(chart.Meta.HiNum), canvas, secondaryMax)
+                LineRenderer.FindAxisOrigin(chart.Axis(chart.Meta.LoGrp), canvas, 0.0#)
+                LineRenderer.FindAxisOrigin(chart.Axis(chart.Meta.HiGrp), canvas, 0.0#)
                 AxisRangeCalculator.InitExtraLines(chart.NumExtraLines, chart.ExtraLines, chart.ExtraLineAddEnds, chart.GridLine1(0), chart.GridLine2(0), chart.GridLine1(1), chart.GridLine2(1))
                 For k = 1 To legendGroups
                     chart.Legend.GLab(k).ShowGroup = True
@@ -445,17 +445,17 @@ Friend Module ParetoChartRenderer
                 BarChartRenderer.LayoutBarChart(chart, canvas)
 
                 If chart.PD.ShowBackgroundFill <> 0 Then
-                    LineRenderer.FillArea(chart.PD.BackgroundTransparency, chart.PD.BackgroundFill, 0, chart.Meta.RightEdge, 0, chart.Meta.Bottom, canvas)
+                    LineRenderer.FillLegendArea(chart.PD.BackgroundTransparency, chart.PD.BackgroundFill, 0, chart.Meta.RightEdge, 0, chart.Meta.Bottom, canvas)
                 End If
                 If chart.PD.ShowBackgroundFrame <> 0 Then
-                    LineRenderer.DrawFrame(chart.PD.BackgroundFrame, 0, chart.Meta.RightEdge, 0, chart.Meta.Bottom, canvas)
+                    LineRenderer.DrawLegendFrame(chart.PD.BackgroundFrame, 0, chart.Meta.RightEdge, 0, chart.Meta.Bottom, canvas)
                 End If
                 interiorLeft = chart.Meta.AxisLoc(loVertIdx) - chart.Meta.iExtend(loVertIdx)
                 interiorRight = chart.Meta.AxisLoc(hiVertIdx) + chart.Meta.iExtend(hiVertIdx)
                 interiorTop = chart.Meta.AxisLoc(hiHortIdx) - chart.Meta.iExtend(hiHortIdx)
                 interiorBottom = chart.Meta.AxisLoc(loHortIdx) + chart.Meta.iExtend(loHortIdx)
                 If chart.PD.ShowInteriorFill <> 0 Then
-                    LineRenderer.FillArea(chart.PD.InteriorTransparency, chart.PD.InteriorFill, interiorLeft, interiorRight, interiorTop, interiorBottom, canvas)
+                    LineRenderer.FillLegendArea(chart.PD.InteriorTransparency, chart.PD.InteriorFill, interiorLeft, interiorRight, interiorTop, interiorBottom, canvas)
                 End If
 
                 ' Each axis pair shares one data-to-pixel mapping, between the two opposite axis
@@ -476,17 +476,17 @@ Friend Module ParetoChartRenderer
                 chart.Axis(chart.Meta.HiNum).Slope = chart.Meta.Slope(yIndex)
                 If worker.CancellationPending Then Exit Sub
 
-                LineRenderer.DrawAxisElement(-1, chart.Axis(chart.Meta.LoVert), chart.Meta, canvas)
-                LineRenderer.DrawAxisElement(-1, chart.Axis(chart.Meta.HiVert), chart.Meta, canvas)
-                LineRenderer.DrawAxisElement(-1, chart.Axis(chart.Meta.HiHort), chart.Meta, canvas)
-                LineRenderer.DrawAxisElement(-1, chart.Axis(chart.Meta.LoHort), chart.Meta, canvas)
+                LineRenderer.DrawAxisPart(-1, chart.Axis(chart.Meta.LoVert), chart.Meta, canvas)
+                LineRenderer.DrawAxisPart(-1, chart.Axis(chart.Meta.HiVert), chart.Meta, canvas)
+                LineRenderer.DrawAxisPart(-1, chart.Axis(chart.Meta.HiHort), chart.Meta, canvas)
+                LineRenderer.DrawAxisPart(-1, chart.Axis(chart.Meta.LoHort), chart.Meta, canvas)
                 ' SetBarValues copies the axis Minimum and Maximum into BarS, so it must follow
                 ' the axis scaling above.
                 BarChartRenderer.BuildBarChartOrder(chart)
                 SetBarValues(chart, bars)
 
                 ReDim drawOrder(0)
-                AxisRangeCalculator.BuildDrawOrder(0, orderCount, drawOrder)
+                AxisRangeCalculator.GetPaintOrder(0, orderCount, drawOrder)
                 'Skip extension line check if there are no extension lines
                 If chart.NumExtensionLines > 0 Then
                     If chart.Meta.Rotated Then
@@ -508,19 +508,19 @@ Friend Module ParetoChartRenderer
 
                     Select Case part
                         Case 0 'Axis Titles
-                            ChartHelpers.DrawHorizontalTitle(chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.iPlot(loVertIdx), chart.Meta.iPlot(hiVertIdx), chart.Meta.Title1(hiHortIdx), hiHortIdx, chart.Labs.Title1(hiHortIdx), canvas)
-                            ChartHelpers.DrawHorizontalTitle(chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.iPlot(loVertIdx), chart.Meta.iPlot(hiVertIdx), chart.Meta.Title2(hiHortIdx), hiHortIdx, chart.Labs.Title2(hiHortIdx), canvas)
-                            ChartHelpers.DrawHorizontalTitle(chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.iPlot(loVertIdx), chart.Meta.iPlot(hiVertIdx), chart.Meta.Title1(loHortIdx), loHortIdx, chart.Labs.Title1(loHortIdx), canvas)
-                            ChartHelpers.DrawHorizontalTitle(chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.iPlot(loVertIdx), chart.Meta.iPlot(hiVertIdx), chart.Meta.Title2(loHortIdx), loHortIdx, chart.Labs.Title2(loHortIdx), canvas)
-                            ChartHelpers.DrawVerticalTitle(chart.Meta.Title1(loVertIdx), chart.Meta.AxisLoc(hiHortIdx), chart.Meta.AxisLoc(loHortIdx), loVertIdx, chart.Labs.Title1(loVertIdx), canvas)
-                            ChartHelpers.DrawVerticalTitle(chart.Meta.Title2(loVertIdx), chart.Meta.AxisLoc(hiHortIdx), chart.Meta.AxisLoc(loHortIdx), loVertIdx, chart.Labs.Title2(loVertIdx), canvas)
-                            ChartHelpers.DrawVerticalTitle(chart.Meta.Title1(hiVertIdx), chart.Meta.AxisLoc(hiHortIdx), chart.Meta.AxisLoc(loHortIdx), hiVertIdx, chart.Labs.Title1(hiVertIdx), canvas)
-                            ChartHelpers.DrawVerticalTitle(chart.Meta.Title2(hiVertIdx), chart.Meta.AxisLoc(hiHortIdx), chart.Meta.AxisLoc(loHortIdx), hiVertIdx, chart.Labs.Title2(hiVertIdx), canvas)
+                            ChartHelpers.PlaceTitle(chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.iPlot(loVertIdx), chart.Meta.iPlot(hiVertIdx), chart.Meta.Title1(hiHortIdx), hiHortIdx, chart.Labs.Title1(hiHortIdx), canvas)
+                            ChartHelpers.PlaceTitle(chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.iPlot(loVertIdx), chart.Meta.iPlot(hiVertIdx), chart.Meta.Title2(hiHortIdx), hiHortIdx, chart.Labs.Title2(hiHortIdx), canvas)
+                            ChartHelpers.PlaceTitle(chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.iPlot(loVertIdx), chart.Meta.iPlot(hiVertIdx), chart.Meta.Title1(loHortIdx), loHortIdx, chart.Labs.Title1(loHortIdx), canvas)
+                            ChartHelpers.PlaceTitle(chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.iPlot(loVertIdx), chart.Meta.iPlot(hiVertIdx), chart.Meta.Title2(loHortIdx), loHortIdx, chart.Labs.Title2(loHortIdx), canvas)
+                            ChartHelpers.DrawTitle(chart.Meta.Title1(loVertIdx), chart.Meta.AxisLoc(hiHortIdx), chart.Meta.AxisLoc(loHortIdx), loVertIdx, chart.Labs.Title1(loVertIdx), canvas)
+                            ChartHelpers.DrawTitle(chart.Meta.Title2(loVertIdx), chart.Meta.AxisLoc(hiHortIdx), chart.Meta.AxisLoc(loHortIdx), loVertIdx, chart.Labs.Title2(loVertIdx), canvas)
+                            ChartHelpers.DrawTitle(chart.Meta.Title1(hiVertIdx), chart.Meta.AxisLoc(hiHortIdx), chart.Meta.AxisLoc(loHortIdx), hiVertIdx, chart.Labs.Title1(hiVertIdx), canvas)
+                            ChartHelpers.DrawTitle(chart.Meta.Title2(hiVertIdx), chart.Meta.AxisLoc(hiHortIdx), chart.Meta.AxisLoc(loHortIdx), hiVertIdx, chart.Labs.Title2(hiVertIdx), canvas)
                         Case 1 'Axis Label
-                            ChartHelpers.DrawHorizontalTitle(chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.AxisLabelLoc(hiHortIdx), chart.Meta.HiHort, chart.Axis(chart.Meta.HiHort).Label, canvas)
-                            ChartHelpers.DrawHorizontalTitle(chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.AxisLabelLoc(loHortIdx), chart.Meta.LoHort, chart.Axis(chart.Meta.LoHort).Label, canvas)
-                            ChartHelpers.DrawVerticalTitle(chart.Meta.AxisLabelLoc(loVertIdx), chart.Meta.AxisLoc(hiHortIdx), chart.Meta.AxisLoc(loHortIdx), chart.Meta.LoVert, chart.Axis(chart.Meta.LoVert).Label, canvas)
-                            ChartHelpers.DrawVerticalTitle(chart.Meta.AxisLabelLoc(hiVertIdx), chart.Meta.AxisLoc(hiHortIdx), chart.Meta.AxisLoc(loHortIdx), chart.Meta.HiVert, chart.Axis(chart.Meta.HiVert).Label, canvas)
+                            ChartHelpers.PlaceTitle(chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.AxisLabelLoc(hiHortIdx), chart.Meta.HiHort, chart.Axis(chart.Meta.HiHort).Label, canvas)
+                            ChartHelpers.PlaceTitle(chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.AxisLoc(loVertIdx), chart.Meta.AxisLoc(hiVertIdx), chart.Meta.AxisLabelLoc(loHortIdx), chart.Meta.LoHort, chart.Axis(chart.Meta.LoHort).Label, canvas)
+                            ChartHelpers.DrawTitle(chart.Meta.AxisLabelLoc(loVertIdx), chart.Meta.AxisLoc(hiHortIdx), chart.Meta.AxisLoc(loHortIdx), chart.Meta.LoVert, chart.Axis(chart.Meta.LoVert).Label, canvas)
+                            ChartHelpers.DrawTitle(chart.Meta.AxisLabelLoc(hiVertIdx), chart.Meta.AxisLoc(hiHortIdx), chart.Meta.AxisLoc(loHortIdx), chart.Meta.HiVert, chart.Axis(chart.Meta.HiVert).Label, canvas)
 
                         Case 2 'Vertical Grid Lines
                             ' The high axis's grid wins. The low axis only draws its grid when the
@@ -529,11 +529,11 @@ Friend Module ParetoChartRenderer
                             showGrid = False
                             If chart.Axis(chart.Meta.HiHort).GridMajor.Active <> 0 Then showGrid = True
                             If chart.Axis(chart.Meta.HiHort).GridMinor.Active <> 0 Then showGrid = True
-                            If showGrid Then LineRenderer.DrawAxisElement(2, chart.Axis(chart.Meta.HiHort), chart.Meta, canvas)
+                            If showGrid Then LineRenderer.DrawAxisPart(2, chart.Axis(chart.Meta.HiHort), chart.Meta, canvas)
                             If Not showGrid Then
                                 If chart.Axis(chart.Meta.LoHort).GridMajor.Active <> 0 Then showGrid = True
                                 If chart.Axis(chart.Meta.LoHort).GridMinor.Active <> 0 Then showGrid = True
-                                If showGrid Then LineRenderer.DrawAxisElement(2, chart.Axis(chart.Meta.LoHort), chart.Meta, canvas)
+                                If showGrid Then LineRenderer.DrawAxisPart(2, chart.Axis(chart.Meta.LoHort), chart.Meta, canvas)
                             End If
                             LineRenderer.DrawRotatedExtraLines(0, chart.Meta, chart.NumExtraLines, chart.ExtraLines, chart.ExtraLineAddEnds, chart.Axis(chart.Meta.LoVert), chart.Axis(chart.Meta.HiHort), canvas)
 
@@ -541,49 +541,49 @@ Friend Module ParetoChartRenderer
                             showGridH = False
                             If chart.Axis(chart.Meta.LoVert).GridMajor.Active <> 0 Then showGridH = True
                             If chart.Axis(chart.Meta.LoVert).GridMinor.Active <> 0 Then showGridH = True
-                            If showGridH Then LineRenderer.DrawAxisElement(3, chart.Axis(chart.Meta.LoVert), chart.Meta, canvas)
+                            If showGridH Then LineRenderer.DrawAxisPart(3, chart.Axis(chart.Meta.LoVert), chart.Meta, canvas)
                             If Not showGridH Then
                                 If chart.Axis(chart.Meta.HiVert).GridMajor.Active <> 0 Then showGridH = True
                                 If chart.Axis(chart.Meta.HiVert).GridMinor.Active <> 0 Then showGridH = True
-                                If showGridH Then LineRenderer.DrawAxisElement(3, chart.Axis(chart.Meta.HiVert), chart.Meta, canvas)
+                                If showGridH Then LineRenderer.DrawAxisPart(3, chart.Axis(chart.Meta.HiVert), chart.Meta, canvas)
                             End If
                             LineRenderer.DrawRotatedExtraLines(1, chart.Meta, chart.NumExtraLines, chart.ExtraLines, chart.ExtraLineAddEnds, chart.Axis(chart.Meta.LoVert), chart.Axis(chart.Meta.HiHort), canvas)
 
                         Case 4 'Graph Border
-                            If chart.Axis(chart.Meta.HiHort).Line.Active = 1 Then LineRenderer.DrawAxisElement(4, chart.Axis(chart.Meta.HiHort), chart.Meta, canvas)
-                            If chart.Axis(chart.Meta.LoHort).Line.Active = 1 Then LineRenderer.DrawAxisElement(4, chart.Axis(chart.Meta.LoHort), chart.Meta, canvas)
+                            If chart.Axis(chart.Meta.HiHort).Line.Active = 1 Then LineRenderer.DrawAxisPart(4, chart.Axis(chart.Meta.HiHort), chart.Meta, canvas)
+                            If chart.Axis(chart.Meta.LoHort).Line.Active = 1 Then LineRenderer.DrawAxisPart(4, chart.Axis(chart.Meta.LoHort), chart.Meta, canvas)
 
                         Case 5 'Reference Lines
-                            If chart.Axis(chart.Meta.HiHort).Ref.Active <> 0 Then AxisGeometry.DrawReferenceLines(chart.Axis(chart.Meta.HiHort), canvas)
-                            If chart.Axis(chart.Meta.LoHort).Ref.Active <> 0 Then AxisGeometry.DrawReferenceLines(chart.Axis(chart.Meta.LoHort), canvas)
+                            If chart.Axis(chart.Meta.HiHort).Ref.Active <> 0 Then AxisGeometry.DrawTickLabels(chart.Axis(chart.Meta.HiHort), canvas)
+                            If chart.Axis(chart.Meta.LoHort).Ref.Active <> 0 Then AxisGeometry.DrawTickLabels(chart.Axis(chart.Meta.LoHort), canvas)
 
                         Case 6 'Ticks
                             showTicks = False
                             If chart.Axis(chart.Meta.HiHort).TickMajor.Active <> 0 Then showTicks = True
                             If chart.Axis(chart.Meta.HiHort).TickMinor.Active <> 0 Then showTicks = True
-                            If showTicks Then LineRenderer.DrawAxisElement(6, chart.Axis(chart.Meta.HiHort), chart.Meta, canvas)
+                            If showTicks Then LineRenderer.DrawAxisPart(6, chart.Axis(chart.Meta.HiHort), chart.Meta, canvas)
                             showTicks = False
                             If chart.Axis(chart.Meta.LoHort).TickMajor.Active <> 0 Then showTicks = True
                             If chart.Axis(chart.Meta.LoHort).TickMinor.Active <> 0 Then showTicks = True
-                            LineRenderer.DrawAxisElement(6, chart.Axis(chart.Meta.LoHort), chart.Meta, canvas)
+                            LineRenderer.DrawAxisPart(6, chart.Axis(chart.Meta.LoHort), chart.Meta, canvas)
 
                         Case 7 'Vertical Axis Lines
-                            If chart.Axis(chart.Meta.LoVert).Line.Active = 1 Then LineRenderer.DrawAxisElement(7, chart.Axis(chart.Meta.LoVert), chart.Meta, canvas)
-                            If chart.Axis(chart.Meta.HiVert).Line.Active = 1 Then LineRenderer.DrawAxisElement(7, chart.Axis(chart.Meta.HiVert), chart.Meta, canvas)
+                            If chart.Axis(chart.Meta.LoVert).Line.Active = 1 Then LineRenderer.DrawAxisPart(7, chart.Axis(chart.Meta.LoVert), chart.Meta, canvas)
+                            If chart.Axis(chart.Meta.HiVert).Line.Active = 1 Then LineRenderer.DrawAxisPart(7, chart.Axis(chart.Meta.HiVert), chart.Meta, canvas)
 
                         Case 8 'Vertical Axis Ref Lines
-                            If chart.Axis(chart.Meta.LoVert).Ref.Active <> 0 Then AxisGeometry.DrawReferenceLines(chart.Axis(chart.Meta.LoVert), canvas)
-                            If chart.Axis(chart.Meta.HiVert).Ref.Active <> 0 Then AxisGeometry.DrawReferenceLines(chart.Axis(chart.Meta.HiVert), canvas)
+                            If chart.Axis(chart.Meta.LoVert).Ref.Active <> 0 Then AxisGeometry.DrawTickLabels(chart.Axis(chart.Meta.LoVert), canvas)
+                            If chart.Axis(chart.Meta.HiVert).Ref.Active <> 0 Then AxisGeometry.DrawTickLabels(chart.Axis(chart.Meta.HiVert), canvas)
 
                         Case 9 'Vertical Axis ticks
                             showTicksV = False
                             If chart.Axis(chart.Meta.LoVert).TickMajor.Active <> 0 Then showTicksV = True
                             If chart.Axis(chart.Meta.LoVert).TickMinor.Active <> 0 Then showTicksV = True
-                            If showTicksV Then LineRenderer.DrawAxisElement(9, chart.Axis(chart.Meta.LoVert), chart.Meta, canvas)
+                            If showTicksV Then LineRenderer.DrawAxisPart(9, chart.Axis(chart.Meta.LoVert), chart.Meta, canvas)
                             showTicksV = False
                             If chart.Axis(chart.Meta.HiVert).TickMajor.Active <> 0 Then showTicksV = True
                             If chart.Axis(chart.Meta.HiVert).TickMinor.Active <> 0 Then showTicksV = True
-                            If showTicksV Then LineRenderer.DrawAxisElement(9, chart.Axis(chart.Meta.HiVert), chart.Meta, canvas)
+                            If showTicksV Then LineRenderer.DrawAxisPart(9, chart.Axis(chart.Meta.HiVert), chart.Meta, canvas)
 
                         Case 11, 12, 13, 14 'Bars (11), bar borders (12), cumulative line (13), symbols (14)
                             DrawParetoBars(part, chart, canvas)
@@ -650,8 +650,8 @@ Friend Module ParetoChartRenderer
         If chart.Legend.ShowLegend = 0 Then Exit Sub
         legendRight = chart.Legend.Left + chart.Legend.Width
         legendBottom = chart.Legend.Top + chart.Legend.Height
-        If chart.Legend.ShowFill <> 0 Then LineRenderer.FillArea(chart.Legend.Transparency, chart.Legend.Fill, legendLeft, legendRight, chart.Legend.Top, legendBottom, canvas)
-        If chart.Legend.ShowFrame <> 0 Then LineRenderer.DrawFrame(chart.Legend.Frame, legendLeft, legendRight, chart.Legend.Top, legendBottom, canvas)
+        If chart.Legend.ShowFill <> 0 Then LineRenderer.FillLegendArea(chart.Legend.Transparency, chart.Legend.Fill, legendLeft, legendRight, chart.Legend.Top, legendBottom, canvas)
+        If chart.Legend.ShowFrame <> 0 Then LineRenderer.DrawLegendFrame(chart.Legend.Frame, legendLeft, legendRight, chart.Legend.Top, legendBottom, canvas)
         LegendLayout.LayoutLegendSections(3, chart.Legend, canvas)
         DrawLegendEntries(3, chart, canvas)
 
@@ -672,7 +672,7 @@ Friend Module ParetoChartRenderer
                 Case 1
                     LegendLayout.DrawVerticalLabels(pass, chart.NumLines, chart.Legend, chart.ExtraLines, chart.Line, canvas)
                 Case 2
-                    LegendLayout.DrawSymbolEntries(pass, chart.Legend, chart.ExtraSymbols, canvas)
+                    LegendLayout.DrawExtraSymbolEntries(pass, chart.Legend, chart.ExtraSymbols, canvas)
             End Select
         Next
     End Sub
@@ -919,7 +919,7 @@ Friend Module ParetoChartRenderer
                     Else
                         chart.DataLabelFormat.NumDecimals = chart.DataLabelFormat.NumCustomDecimals
                     End If
-                    chart.DataLabelFormat.BuildFormatString()
+                    chart.DataLabelFormat.BuildFormatStrings()
                     chart.DataLabel.Text = Format(labelValue, chart.DataLabelFormat.OutNumberFormatString)
                     Select Case chart.AxisScale
                         Case _ParetoScale.Individual
@@ -982,7 +982,7 @@ Friend Module ParetoChartRenderer
                         Else
                             chart.DataLabelFormatPct.NumDecimals = chart.DataLabelFormatPct.NumCustomDecimals
                         End If
-                        chart.DataLabelFormatPct.BuildFormatString()
+                        chart.DataLabelFormatPct.BuildFormatStrings()
                         chart.DataLabelPct.Text = Format(pctValue, chart.DataLabelFormatPct.OutNumberFormatString)
                         LineRenderer.DrawBarLabel(chart.Formtype, pctTop, chart.BarS.YMin, pctBase, chart.Meta.Rotated, chart.DataLabelPct, _LabelPosition.Outside, center, chart.Axis(chart.Meta.LoVert), chart.Axis(chart.Meta.LoHort), canvas)
                     End If
@@ -1099,8 +1099,8 @@ Friend Module ParetoChartRenderer
         bar.ShowSymbol = 1
         bar.ShowLine = 1
         bar.Stack = 0
-        LineRenderer.InitLine(_LineDirection.Vertical, Color.Black, bar.Border)
-        LineRenderer.InitLine(_LineDirection.Vertical, Color.Blue, bar.Line)
+        LineRenderer.InitializeLine(_LineDirection.Vertical, Color.Black, bar.Border)
+        LineRenderer.InitializeLine(_LineDirection.Vertical, Color.Blue, bar.Line)
         If item = 1 Then
             bar.FillGroups.Initialize(_ObjectNumType.Group, _ObjectFormatSource.Multiple, Color.Yellow, 0)
         Else

@@ -209,8 +209,8 @@ Partial Module RosePlotRenderer
                 ChartAxisHelpers.LayoutAxisLabelsAtZero(plot.Axis(1), emptyText, canvas)
                 ChartAxisHelpers.LayoutAxisLabelsAtZero(plot.Axis(3), emptyText, canvas)
                 ChartAxisHelpers.LayoutAxisLabelsAtZero(plot.Axis(2), emptyText, canvas)
-                AxisRangeCalculator.PrepareExtraLines(plot.NumExtraLines, plot.ExtraLines, plot.ExtraLineAddEnds, plot.GridLine1(0), plot.GridLine2(0), plot.GridLine1(1), plot.GridLine2(1))
-                LegendLayout.InitLegend(plot.PlotData.NumGroups, plot.Legend)
+                AxisRangeCalculator.InitExtraLines(plot.NumExtraLines, plot.ExtraLines, plot.ExtraLineAddEnds, plot.GridLine1(0), plot.GridLine2(0), plot.GridLine1(1), plot.GridLine2(1))
+                LegendLayout.UpdateLegendVisibility(plot.PlotData.NumGroups, False, plot.Legend)
                 LegendLayout.LayoutLegendSections(1, plot.Legend, canvas)
                 LegendLayout.BuildRoseLegendEntries(1, plot, canvas)
                 ' The first pass leaves a count in NumEntries. The array is then re-created
@@ -223,17 +223,17 @@ Partial Module RosePlotRenderer
                 End If
                 AxisGeometry.ComputeRoseLayout(plot, canvas)
                 If plot.PlotData.ShowBackgroundFill <> 0 Then
-                    LineRenderer.FillRectangle(plot.PlotData.BackgroundTransparency, plot.PlotData.BackgroundFill, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, canvas)
+                    LineRenderer.FillLegendArea(plot.PlotData.BackgroundTransparency, plot.PlotData.BackgroundFill, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, canvas)
                 End If
                 If plot.PlotData.ShowBackgroundFrame <> 0 Then
-                    LineRenderer.DrawFrame(plot.PlotData.BackgroundFrame.Group(0).Transparency, plot.PlotData.BackgroundFrame, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, canvas)
+                    LineRenderer.DrawLegendFrame(plot.PlotData.BackgroundFrame.Group(0).Transparency, plot.PlotData.BackgroundFrame, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, canvas)
                 End If
                 interiorLeft = plot.Meta.AxisLoc(0) - plot.Meta.iExtend(0)
                 interiorRight = plot.Meta.AxisLoc(1) + plot.Meta.iExtend(1)
                 interiorTop = plot.Meta.AxisLoc(2) - plot.Meta.iExtend(3)
                 interiorBottom = plot.Meta.AxisLoc(3) + plot.Meta.iExtend(2)
                 If plot.PlotData.ShowInteriorFill <> 0 Then
-                    LineRenderer.FillRectangle(plot.PlotData.InteriorTransparency, plot.PlotData.InteriorFill, interiorLeft, interiorRight, interiorTop, interiorBottom, canvas)
+                    LineRenderer.FillLegendArea(plot.PlotData.InteriorTransparency, plot.PlotData.InteriorFill, interiorLeft, interiorRight, interiorTop, interiorBottom, canvas)
                 End If
                 ' The Y range maps Min to AxisLoc(3) and Max to AxisLoc(2), so larger values sit
                 ' higher. Both axes on each side share one slope and intercept, and every pixel
@@ -251,10 +251,10 @@ Partial Module RosePlotRenderer
                 If worker.CancellationPending Then
                     Exit Sub
                 End If
-                LineRenderer.DrawAxis(-1, plot.Axis(0), plot.Meta, canvas)
-                LineRenderer.DrawAxis(-1, plot.Axis(1), plot.Meta, canvas)
-                LineRenderer.DrawAxis(-1, plot.Axis(2), plot.Meta, canvas)
-                LineRenderer.DrawAxis(-1, plot.Axis(3), plot.Meta, canvas)
+                LineRenderer.DrawAxisPart(-1, plot.Axis(0), plot.Meta, canvas)
+                LineRenderer.DrawAxisPart(-1, plot.Axis(1), plot.Meta, canvas)
+                LineRenderer.DrawAxisPart(-1, plot.Axis(2), plot.Meta, canvas)
+                LineRenderer.DrawAxisPart(-1, plot.Axis(3), plot.Meta, canvas)
                 ' plot.Order holds the user's layer order. It is passed through the table from
                 ' BuildDrawOrder to get the layer number. Later layers paint over earlier ones.
                 BuildDrawOrder(orderCount, order)
@@ -307,14 +307,14 @@ Partial Module RosePlotRenderer
                             End If
                             DrawInteriorBins(layer, validData, plot, canvas, worker)
                         Case 0
-                            ChartHelpers.DrawHorizontalTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(2), 2, plot.Labs.Title1(2), canvas)
-                            ChartHelpers.DrawHorizontalTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(2), 2, plot.Labs.Title2(2), canvas)
-                            ChartHelpers.DrawHorizontalTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(3), 3, plot.Labs.Title1(3), canvas)
-                            ChartHelpers.DrawHorizontalTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(3), 3, plot.Labs.Title2(3), canvas)
-                            ChartHelpers.DrawVerticalTitle(plot.Meta.Title1(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Labs.Title1(0), canvas)
-                            ChartHelpers.DrawVerticalTitle(plot.Meta.Title2(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Labs.Title2(0), canvas)
-                            ChartHelpers.DrawVerticalTitle(plot.Meta.Title1(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Labs.Title1(1), canvas)
-                            ChartHelpers.DrawVerticalTitle(plot.Meta.Title2(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Labs.Title2(1), canvas)
+                            ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(2), 2, plot.Labs.Title1(2), canvas)
+                            ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(2), 2, plot.Labs.Title2(2), canvas)
+                            ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(3), 3, plot.Labs.Title1(3), canvas)
+                            ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(3), 3, plot.Labs.Title2(3), canvas)
+                            ChartHelpers.DrawTitle(plot.Meta.Title1(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Labs.Title1(0), canvas)
+                            ChartHelpers.DrawTitle(plot.Meta.Title2(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Labs.Title2(0), canvas)
+                            ChartHelpers.DrawTitle(plot.Meta.Title1(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Labs.Title1(1), canvas)
+                            ChartHelpers.DrawTitle(plot.Meta.Title2(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Labs.Title2(1), canvas)
                         Case 4
                             For drawCommentIndex = 1 To plot.Labs.NumComments
                                 LineRenderer.DrawValueLabel(False, plot.Labs.Comments(drawCommentIndex), plot.Axis(0), plot.Axis(3), plot.Meta, canvas)
@@ -360,23 +360,23 @@ Partial Module RosePlotRenderer
         End Using
         ' Labels are restored after the metafile and graphics are disposed. This undoes the text
         ' substitution made by BuildLabelText.
-        ChartHelpers.RestoreLabelText(plot.Axis(2).Label)
-        ChartHelpers.RestoreLabelText(plot.Axis(3).Label)
-        ChartHelpers.RestoreLabelText(plot.Axis(0).Label)
-        ChartHelpers.RestoreLabelText(plot.Axis(1).Label)
-        ChartHelpers.RestoreLabelText(plot.Labs.Title1(2))
-        ChartHelpers.RestoreLabelText(plot.Labs.Title2(2))
-        ChartHelpers.RestoreLabelText(plot.Labs.Title1(3))
-        ChartHelpers.RestoreLabelText(plot.Labs.Title2(3))
-        ChartHelpers.RestoreLabelText(plot.Labs.Title1(0))
-        ChartHelpers.RestoreLabelText(plot.Labs.Title2(0))
-        ChartHelpers.RestoreLabelText(plot.Labs.Title1(1))
-        ChartHelpers.RestoreLabelText(plot.Labs.Title2(1))
+        ChartHelpers.ClearLabelText(plot.Axis(2).Label)
+        ChartHelpers.ClearLabelText(plot.Axis(3).Label)
+        ChartHelpers.ClearLabelText(plot.Axis(0).Label)
+        ChartHelpers.ClearLabelText(plot.Axis(1).Label)
+        ChartHelpers.ClearLabelText(plot.Labs.Title1(2))
+        ChartHelpers.ClearLabelText(plot.Labs.Title2(2))
+        ChartHelpers.ClearLabelText(plot.Labs.Title1(3))
+        ChartHelpers.ClearLabelText(plot.Labs.Title2(3))
+        ChartHelpers.ClearLabelText(plot.Labs.Title1(0))
+        ChartHelpers.ClearLabelText(plot.Labs.Title2(0))
+        ChartHelpers.ClearLabelText(plot.Labs.Title1(1))
+        ChartHelpers.ClearLabelText(plot.Labs.Title2(1))
         For restoreIndex = 1 To plot.Labs.NumComments
-            ChartHelpers.RestoreLabelText(plot.Labs.Comments(restoreIndex))
+            ChartHelpers.ClearLabelText(plot.Labs.Comments(restoreIndex))
         Next restoreIndex
-        ChartHelpers.RestoreLabelText(plot.Legend.Label)
-        ChartHelpers.RestoreLabelText(plot.Legend.Label2)
+        ChartHelpers.ClearLabelText(plot.Legend.Label)
+        ChartHelpers.ClearLabelText(plot.Legend.Label2)
     End Sub
     ''' <summary>
     ''' Draws user-placed extra symbols. A symbol is drawn only when it is active and both of its
@@ -2244,14 +2244,14 @@ Partial Module RosePlotRenderer
         ' every label. When all values are equal there is no range, and 0 decimals is used.
         If plot.MagnitudeLabelFormat.DecimalsAuto Then
             If maxValue > minValue Then
-                LineRenderer.ComputeAutoDecimals(minValue, maxValue, plot.MagnitudeLabelFormat)
+                LineRenderer.SetAutoDecimals(minValue, maxValue, plot.MagnitudeLabelFormat)
             Else
                 plot.MagnitudeLabelFormat.NumDecimals = 0
             End If
         Else
             plot.MagnitudeLabelFormat.NumDecimals = plot.MagnitudeLabelFormat.NumCustomDecimals
         End If
-        plot.MagnitudeLabelFormat.BuildFormatString()
+        plot.MagnitudeLabelFormat.BuildFormatStrings()
         For magnitudeIndex = firstIndex To plot.NumMagnitudeCircles
             If plot.MagnitudeType = 1 Then
                 labelLine.Text = Format(scaleMax * magnitudeIndex / plot.NumMagnitudeCircles / 100.0F, plot.MagnitudeLabelFormat.OutNumberFormatString)
@@ -2333,14 +2333,14 @@ Partial Module RosePlotRenderer
             Case Else
                 If plot.ReferenceCircleLabelFormat.DecimalsAuto Then
                     If maxValue > minValue Then
-                        LineRenderer.ComputeAutoDecimals(minValue, maxValue, plot.ReferenceCircleLabelFormat)
+                        LineRenderer.SetAutoDecimals(minValue, maxValue, plot.ReferenceCircleLabelFormat)
                     Else
                         plot.ReferenceCircleLabelFormat.NumDecimals = 0
                     End If
                 Else
                     plot.ReferenceCircleLabelFormat.NumDecimals = plot.ReferenceCircleLabelFormat.NumCustomDecimals
                 End If
-                plot.ReferenceCircleLabelFormat.BuildFormatString()
+                plot.ReferenceCircleLabelFormat.BuildFormatStrings()
         End Select
         For tickIndex = 1 To plot.ReferenceCircleNumMajorTicks
             tickAngle = 360 * (tickIndex - 1) / plot.ReferenceCircleNumMajorTicks
