@@ -333,11 +333,14 @@ Partial Module ExportHelpers
 		Dim upperName As String
 		Dim q As Integer
 		Dim savedFlag As Boolean
+		Dim prefixed As Boolean
 		'
 		Do
 			nameLength = Len(name)
 			If (nameLength > 0) Then
-				If SpreadHelpers.IsIdentifierChar(Left(name, 1), 1) Then
+				' The prefix stands for a valid first character: a prefixed name is not prefixed again
+				' (else a prefix that does not start with a letter would be added without end).
+				If prefixed OrElse SpreadHelpers.IsIdentifierChar(Left(name, 1), 1) Then
 					For position = 2 To nameLength
 						If SpreadHelpers.IsIdentifierChar(Mid(name, position, 1), 0) = 0 Then
 							' Each invalid character after the first becomes a space, so the
@@ -347,10 +350,11 @@ Partial Module ExportHelpers
 						End If
 					Next position
 				Else
-					' The prefixed name goes back through the loop so its new first character is
+					' The prefixed name goes back through the loop so its other characters are
 					' checked. The duplicate check waits for that next pass.
 					name = ResourceStrings.GetString(413408) & name
 					k = 1
+					prefixed = True
 					Continue Do
 				End If
 			Else

@@ -273,12 +273,14 @@ Module ReportSettings
     Public DecimalFormats() As String
     Public DefaultColumnIndex As Integer
     Public DefaultDirectory As String
-    Public DefaultMV As Integer
-    Public DefaultNR As Integer
+    ' The size of a new data sheet: 256 variables (the count ParserHelpers takes when none is set); the files
+    ' give no row count, so a new sheet has 1000 rows.
+    Public DefaultMV As Integer = 256
+    Public DefaultNR As Integer = 1000
     Public DefaultNumSyms As Integer
     Public DefaultRadius As Double
     Public DefaultRowCount As Integer
-    Public DefaultSortColumnIndex As Integer
+    Public DefaultSortColumnIndex As Integer = DefaultMV
     Public DefaultSortRowIndex As Integer
     Public DelimChar As String = ChrW(&HE006)
     Public Delimiter As String = ChrW(&HE007)
@@ -355,7 +357,8 @@ Module ReportSettings
     Public MaxRows As Integer
     Public MaxSymbolIndex As Integer
     Public MaxSymbols As Integer
-    Public Messages() As String
+    ' The program's messages (slots up to 591 are read); their texts are not in the files, so they stay empty.
+    Public Messages(591) As String
     Public MetaSeparator As String = ChrW(&HE017)
     Public MissingValue As Double
     Public Mode As Integer
@@ -513,7 +516,8 @@ Module ReportSettings
     Public SingleSelectCount As Integer
     Public PageView As Integer
     Public ProgramName As String
-    Public SessionFolder As String
+    ' The folder of this session's temporary files (data files written for outside tools), made at start.
+    Public SessionFolder As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())).FullName
     Public StandardRadius As Double
     Public UsageCount As Integer
     Public Variable_Names() As String
