@@ -76,11 +76,12 @@ Partial Module ConditionChecker
 
                 .Context.Filter.HasError = False
 
+                ' The state slots exist before the branches: the branch without conditions writes slot 0 too.
+                ReDim .Context.CalcStates(0)
+                ReDim .Context.EvalContexts(0)
                 ' Parse conditions
                 If .Context.Filter.NumConditions > 0 And skipParse = False Then
 
-                    ReDim .Context.CalcStates(0)
-                    ReDim .Context.EvalContexts(0)
                     ReDim .Context.EvalContexts(0).valueRecords(maxVars)
                     .Context.EvalContexts(0).capacity = 500
                     .Context.EvalContexts(0).status = 0

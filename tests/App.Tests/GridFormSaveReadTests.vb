@@ -1,0 +1,31 @@
+Public Class GridFormSaveReadTests
+    <Fact>
+    Public Sub NumbersInTwoColumnsAreSavedAndReadBack()
+        Dim grid As BRAVATRO.GridForm = Charting.AppContext.ChartFormFactory.GetMainForm()
+        ' A new, empty workbook, as the data window makes at start.
+        grid.ResetFileInfo()
+        grid.ResetWorkbook()
+        For r As Integer = 0 To 2
+            grid.DataSheet.SetValue(r, 0, r + 1.5)
+            grid.DataSheet.SetValue(r, 1, 10 * (r + 1))
+        Next
+        ' The program's own data file: its extension (hidden string 173115) after the extension separator.
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName() & Charting.StringTable2.GetText(172067) & Charting.StringTable2.GetText(173115))
+        Try
+            Charting.ExportHelpers.FillFileInfo(file, grid._previousFileInfo, "")
+            grid.SaveDataFile(file)
+            Assert.True(IO.File.Exists(file))
+
+            grid.ResetFileInfo()
+            grid.ResetWorkbook()
+            Assert.Null(grid.DataSheet.GetValue(0, 0))
+
+            Charting.ExportHelpers.FillFileInfo(file, grid.CurrentFile, "")
+            grid.LoadFileInfo(True)
+            Assert.Equal(2.5, CDbl(grid.DataSheet.GetValue(1, 0)))
+            Assert.Equal(30.0, CDbl(grid.DataSheet.GetValue(2, 1)))
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+End Class
