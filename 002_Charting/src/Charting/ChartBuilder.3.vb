@@ -14,8 +14,8 @@ Partial Friend NotInheritable Class ChartBuilder
 		' as the first moving range.
 		Const LGHT As Double = 1.7E+308
 
-		InitializeRowSegments(_chartParams.RowStop, _chartParams.CalcRows)
-		InitializeRowSegments(_chartParams.RowStop, _chartParams.ChartRows)
+		ControlChartHelpers.ComputeRowRange(_chartParams.RowStop, _chartParams.CalcRows)
+		ControlChartHelpers.ComputeRowRange(_chartParams.RowStop, _chartParams.ChartRows)
 
 		'setup first and last row - allow for different range for charts
 
@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class ChartBuilder
 		' An empty or single-row span cannot yield limits, so the method stops with an error
 		' message.
 		If _chartParams.Last <= _chartParams.First Then
-			errorMessage = messages(116) 'Insufficient data in range
+			_captionText = messages(116) 'Insufficient data in range
 			Exit Sub
 		End If
 
@@ -291,7 +291,7 @@ Partial Friend NotInheritable Class ChartBuilder
 				' Rows outside the active subset are skipped before their values are read.
 				If ConditionChecker.TryAdvance(_currentRow) Then
 
-					_isEnabled = EvaluateSubsets(_currentRow)
+					_isEnabled = ControlChartHelpers.RowInUse(_currentRow, _chartParams)
 					If _isEnabled Then
 						ExportHelpers.ApplyRowValues(_currentRow, _labelVarIndex, _valuesA, _rawValues, _markerShape)
 						If _markerShape <> 0 Then
@@ -479,7 +479,7 @@ Partial Friend NotInheritable Class ChartBuilder
 		AppHelpers.Tick()
 		' Stop when no subgroup had any value.
 		If _chartParams.MaxCount <= 0 Or _chartParams.obscount < 1 Then
-			errorMessage = messages(117)
+			_captionText = messages(117)
 			Exit Sub
 		End If
 

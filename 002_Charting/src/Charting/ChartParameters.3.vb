@@ -12,8 +12,8 @@ Partial Friend NotInheritable Class ChartParameters
 		Dim obsIndex As Integer
 		Dim lastObs As Integer
 
-		SetRowRange(_chartParams.RowStop, _chartParams.CalcRows)
-		SetRowRange(_chartParams.RowStop, _chartParams.ChartRows)
+		ControlChartHelpers.ComputeRowRange(_chartParams.RowStop, _chartParams.CalcRows)
+		ControlChartHelpers.ComputeRowRange(_chartParams.RowStop, _chartParams.ChartRows)
 		_chartParams.First = _chartParams.CalcRows.First
 		_chartParams.Last = _chartParams.CalcRows.Last
 		If _chartParams.ChartRows.Last > _chartParams.Last Then
@@ -342,7 +342,7 @@ Partial Friend NotInheritable Class ChartParameters
 					End With
 				End If
 				If ConditionChecker.TryAdvance(CurrentRow) Then
-					IsAutoScale = GetlowerSeg(CurrentRow)
+					IsAutoScale = ControlChartHelpers.RowInUse(CurrentRow, _chartParams)
 					If IsAutoScale Then	'get data for this row
 						ExportHelpers.ApplyRowValues(CurrentRow, ReplicationIndex, ValueEntries, ExtraValues, PrintDigits)
 						If PrintDigits <> 0 Then
@@ -771,6 +771,9 @@ Partial Friend NotInheritable Class ChartParameters
 		_chartParams.REWMAmin = 1.7E+308
 		_chartParams.REWMAmax = -1.7E+308
 		RulerCount = 1
+		_chartParams.ChartType = 1
+		ComputeSpecBounds()
+		CountRunExceptions()
 		_chartParams.ChartType = 0
 		ComputeXbarLimits()
 		CountRunExceptions()

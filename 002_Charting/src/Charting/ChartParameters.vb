@@ -376,10 +376,14 @@ Partial Friend NotInheritable Class ChartParameters
         SampleRecords = Records
         _panel = Frm
         SetReportTitles()
-        BuildReport()
         BuildChartData()
-        ComputeSpecBounds()
+        BuildReport()
         FillSubgroupStatistics()
+    End Sub
+
+    ''' <summary>The exceptions section of the current segment (ControlChartHelpers.WriteRunExceptions).</summary>
+    Private Sub PrintRSidePlot()
+        ControlChartHelpers.WriteRunExceptions(MinimumRows, _chartParams, XbarCharts, ColumnOrder, RowOrder, GroupNames, _messages, _rulers, SectionIndex, SectionLists, Iterations, ReferenceType, _panel)
     End Sub
 End Class
 End Namespace

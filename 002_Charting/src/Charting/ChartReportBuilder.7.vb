@@ -14,12 +14,12 @@ Namespace Charting
                 End If
 
                 'Set xbar(i)
-                ExportHelpers.ComputeRowStatistic(Bars(XbarIndex).xbar, 1, 1, Bars(XbarIndex).Row, RowFlags, RunTable)
+                ExportHelpers.StoreResultValue(Bars(XbarIndex).xbar, 1, 1, Bars(XbarIndex).Row, RowFlags, RunTable)
 
                 If Parameters.RangeChart = 0 Then
-                    ExportHelpers.ComputeRowStatistic(Bars(XbarIndex).Range, 2, 1, Bars(XbarIndex).Row, RowFlags, RunTable)
+                    ExportHelpers.StoreResultValue(Bars(XbarIndex).Range, 2, 1, Bars(XbarIndex).Row, RowFlags, RunTable)
                 Else
-                    ExportHelpers.ComputeRowStatistic(Bars(XbarIndex).StandardDeviation, 2, 1, Bars(XbarIndex).Row, RowFlags, RunTable)
+                    ExportHelpers.StoreResultValue(Bars(XbarIndex).StandardDeviation, 2, 1, Bars(XbarIndex).Row, RowFlags, RunTable)
                 End If
             Next 'XbarIndex
         End Sub
@@ -178,7 +178,7 @@ Namespace Charting
                     ' never checked.
                     If GroupIndex <> Math.Abs(Bars(CurrentIndex).Segment) Then Continue For
 
-                    CalcZonesAndRuns(GroupIndex, CurrentIndex, ColumnIndex, Parameters, _centerTable, SigmaTable, RangeFactors, AltMeanTable, Bars, RunFlags, Panel)
+                    ControlChartHelpers.EvaluateRunRules(GroupIndex, CurrentIndex, ColumnIndex, Parameters, _centerTable, SigmaTable, RangeFactors, AltMeanTable, Bars, RunFlags, Panel)
 
                     ' Only the lowest-numbered rule that fired is recorded on the bar.
                     For RunIndex = 1 To RunLimit

@@ -362,9 +362,14 @@ Namespace Charting
         SubgroupRecords = Records
         Panel = Frm
         SetReportTitles()
-        BuildReport()
         BuildXbarChartData()
+        BuildReport()
         FillXbarValues()
+    End Sub
+
+    ''' <summary>The exceptions section of the current segment (ControlChartHelpers.WriteRunExceptions).</summary>
+    Private Sub WriteSecondChartSection()
+        ControlChartHelpers.WriteRunExceptions(GroupIndex, Parameters, Bars, _rowIndexes, _columnIndexes, PointNotes, Messages, _rulers, _bandCount, _sectionLists, _groupCount, Report, Panel)
     End Sub
     End Class
 End Namespace

@@ -3,8 +3,8 @@ Namespace Charting
 Partial Friend NotInheritable Class ControlChartCalculator
 
     Private Sub Build2()
-        LimitRows(_chartParams.RowStop, _chartParams.CalcRows)
-        LimitRows(_chartParams.RowStop, _chartParams.ChartRows)
+        ControlChartHelpers.ComputeRowRange(_chartParams.RowStop, _chartParams.CalcRows)
+        ControlChartHelpers.ComputeRowRange(_chartParams.RowStop, _chartParams.ChartRows)
         _chartParams.First = _chartParams.CalcRows.First
         _chartParams.Last = _chartParams.CalcRows.Last
         ' First and Last are widened to cover both the calculation rows and the chart rows, so
@@ -297,7 +297,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
                     RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(268331) & Row)
                 End If
                 If ConditionChecker.TryAdvance(Row) = True Then
-                    IsVisible = IsRowSelected(Row)
+                    IsVisible = ControlChartHelpers.RowInUse(Row, _chartParams)
                     If IsVisible = True Then
                         ExportHelpers.ApplyRowValues(Row, Maximum, Inputs, Arguments, Sequence)
                         If Sequence <> 0 Then
@@ -702,6 +702,9 @@ Partial Friend NotInheritable Class ControlChartCalculator
         _chartParams.REWMAmin = 1.7E+308
         _chartParams.REWMAmax = -1.7E+308
         Tally = 1
+        _chartParams.ChartType = 1
+        ComputeXbarLimits()
+        CountRunExceptions()
         _chartParams.ChartType = 0
         ComputeControlLimits2()
         CountRunExceptions()
