@@ -10,7 +10,8 @@ Public Class GridFormSaveReadTests
             grid.DataSheet.SetValue(r, 1, 10 * (r + 1))
         Next
         ' The program's own data file: its extension (hidden string 173115) after the extension separator.
-        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName() & Charting.StringTable2.GetText(172067) & Charting.StringTable2.GetText(173115))
+        Dim folder As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())).FullName
+        Dim file As String = IO.Path.Combine(folder, "data" & Charting.StringTable2.GetText(172067) & Charting.StringTable2.GetText(173115))
         Try
             Charting.ExportHelpers.FillFileInfo(file, grid._previousFileInfo, "")
             grid.SaveDataFile(file)
@@ -25,7 +26,7 @@ Public Class GridFormSaveReadTests
             Assert.Equal(2.5, CDbl(grid.DataSheet.GetValue(1, 0)))
             Assert.Equal(30.0, CDbl(grid.DataSheet.GetValue(2, 1)))
         Finally
-            IO.File.Delete(file)
+            IO.Directory.Delete(folder, True)
         End Try
     End Sub
 End Class
