@@ -1,6 +1,7 @@
 using System;
 using Extreme.Collections;
 using Extreme.Mathematics;
+using System.Numerics;
 
 namespace Extreme
 {
@@ -63,7 +64,7 @@ namespace Extreme
           return double.MaxValue;
         case 'S':
         case 's':
-          return 5.562684646268003E-309;
+          return 2.225073858507201E-308;
         default:
           return double.NaN;
       }
@@ -105,7 +106,7 @@ namespace Extreme
           return float.MaxValue;
         case 'S':
         case 's':
-          return 2.938736E-39f;
+          return 1.1754944E-38f;
         default:
           return float.NaN;
       }
