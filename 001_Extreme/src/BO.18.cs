@@ -406,7 +406,7 @@ namespace Extreme
           if (p > 1)
             BO<A>.V(MatrixTriangle.Lower, p - 1, n, b.From(1, 0), v.From(1, 0));
           // V must be formed here, before b's lower part is overwritten with zeros just below.
-          BO<A>.AB(p, p, Math.Min(p, n), v, tau, work, out info);
+          BO<A>.DORG2R(p, p, Math.Min(p, n), v, tau, work, out info);
         }
         for (int j = 0; j <= l - 2; ++j)
           QQ.O<A>(l - j - 1, Mathematics.Operations<A>.Zero, b.Column(j).From(j + 1));
@@ -439,13 +439,13 @@ namespace Extreme
             ++k;
         }
         // Applies the same Qᵀ to the last l columns of a, which are not part of that QR.
-        BO<A>.CB(MatrixOperationSide.Left, TransposeOperation.Transpose, m, l, Math.Min(m, n - l), a, tau, a.From(0, n - l), work, out info);
+        BO<A>.DORM2R(MatrixOperationSide.Left, TransposeOperation.Transpose, m, l, Math.Min(m, n - l), a, tau, a.From(0, n - l), work, out info);
         if (wantu)
         {
           BO<A>.O(MatrixTriangle.Both, m, m, Mathematics.Operations<A>.Zero, Mathematics.Operations<A>.Zero, u);
           if (m > 1)
             BO<A>.V(MatrixTriangle.Lower, m - 1, n - l, a.From(1, 0), u.From(1, 0));
-          BO<A>.AB(m, m, Math.Min(m, n - l), u, tau, work, out info);
+          BO<A>.DORG2R(m, m, Math.Min(m, n - l), u, tau, work, out info);
         }
         if (wantq)
           BO<A>.O(forwrd, n, n - l, q, iwork);
@@ -468,7 +468,7 @@ namespace Extreme
         {
           BO<A>.V(m - k, l, a.From(k, n - l), tau, work, out info);
           if (wantu)
-            BO<A>.CB(MatrixOperationSide.Right, TransposeOperation.None, m, m - k, Math.Min(m - k, l), a.From(k, n - l), tau, u.From(0, k), work, out info);
+            BO<A>.DORM2R(MatrixOperationSide.Right, TransposeOperation.None, m, m - k, Math.Min(m - k, l), a.From(k, n - l), tau, u.From(0, k), work, out info);
           for (int j = n - l; j < n; ++j)
             QQ.O<A>(m - (j - n + k + l) - 1, Mathematics.Operations<A>.Zero, a.Column(j).From(j - n + k + l + 1));
         }

@@ -334,7 +334,7 @@ int nv, Array2D<Complex<A>> wv, Array1D<Complex<A>> work, int lwork) {
             } else {
                 O(jw, 1, jw - 1, t, work, work, -1, out info);
                 lwk1 = Operations<A>.ToInt32(work[0].Re);
-                V(MatrixOperationSide.Right, TransposeOperation.None, jw, jw, 1, jw - 1, t, work, v, work, -1, out info);
+                DORMHR(MatrixOperationSide.Right, TransposeOperation.None, jw, jw, 1, jw - 1, t, work, v, work, -1, out info);
                 lwk2 = Operations<A>.ToInt32(work[0].Re);
                 O(true, true, jw, 1, jw, t, shifts, 1, jw, v, work, -1, out infoQR);
                 lwk3 = Operations<A>.ToInt32(work[0].Re);
@@ -351,7 +351,7 @@ int nv, Array2D<Complex<A>> wv, Array1D<Complex<A>> work, int lwork) {
             if (windowSize < 1) return;
             safeMin = DLAMCH('S');
             safeMax = Operations<A>.Divide(Operations<A>.One, safeMin);
-            Z(ref safeMin, ref safeMax);
+            Ignore(ref safeMin, ref safeMax);
             ulp = DLAMCH('P');
             // Any value smaller than smallNum is treated as negligible, even when ulp times the
             // entry underflows.
@@ -461,7 +461,7 @@ Operations<A>.Max(smallNum, Operations<A>.Multiply(ulp, foo)))) {
                 O(MatrixTriangle.Upper, jw, jw, t, h.From(kwtop, kwtop));
                 CoreImplementations<A>.Blas.Copy(jw - 1, t.VectorFrom(1, 0, ldt + 1), h.VectorFrom(kwtop + 1, kwtop, ldh + 1));
                 if (shiftCount > 1 && s != Complex<A>.Zero) {
-                    V(MatrixOperationSide.Right, TransposeOperation.None, jw, shiftCount, 1, shiftCount, t, work, v, work.From(jw), lwork - jw, out info);
+                    DORMHR(MatrixOperationSide.Right, TransposeOperation.None, jw, shiftCount, 1, shiftCount, t, work, v, work.From(jw), lwork - jw, out info);
                 }
                 if (computeSchur) {
                     ltop = 1;

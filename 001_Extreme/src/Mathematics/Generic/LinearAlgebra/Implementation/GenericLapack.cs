@@ -40,12 +40,12 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 
 		public override void LUDecompose(int m, int n, Array2D<Complex<T>> a, Array1D<int> ipiv, out int info)
 		{
-			GenericLapackRoutines<T>.Getrf(m, n, a, ipiv, out info);
+			BO<T>.Getrf(m, n, a, ipiv, out info);
 		}
 
 		public override void LUSolve(TransposeOperation trans, int n, int nrhs, Array2D<Complex<T>> a, Array1D<int> ipiv, Array2D<Complex<T>> b, out int info)
 		{
-			GenericLapackRoutines<T>.Getrs(trans, n, nrhs, a, ipiv, b, out info);
+			BO<T>.Getrs(trans, n, nrhs, a, ipiv, b, out info);
 		}
 
 		public override void LUInvert(int n, Array2D<Complex<T>> a, Array1D<int> ipiv, out int info)
@@ -55,14 +55,14 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			int blockSize = BO<T>.Z(1, "ZGETRI", " ", n, -1, -1, -1);
 			int lwork = n * blockSize;
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(lwork);
-			GenericLapackRoutines<T>.Getri(n, a, ipiv, work, lwork, out info);
+			BO<T>.Getri(n, a, ipiv, work, lwork, out info);
 		}
 
 		public override void LUEstimateCondition(MatrixNorm norm, int n, Array2D<Complex<T>> a, T anorm, out T rcond, out int info)
 		{
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(2 * n);
 			Array1D<T> rwork = new Array1D<T>(2 * n);
-			GenericLapackRoutines<T>.Gecon(norm, n, a, anorm, out rcond, work, rwork, out info);
+			BO<T>.Gecon(norm, n, a, anorm, out rcond, work, rwork, out info);
 		}
 
 		public override void QRDecompose(int m, int n, Array2D<Complex<T>> a, Array1D<Complex<T>> tau, out int info)
@@ -70,7 +70,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			int blockSize = BO<T>.Z(1, "ZGEQRF", " ", m, n, -1, -1);
 			int lwork = n * blockSize;
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(lwork);
-			GenericLapackRoutines<T>.Geqrf(m, n, a, tau, work, lwork, out info);
+			BO<T>.Geqrf(m, n, a, tau, work, lwork, out info);
 		}
 
 		public override void QRUnitaryMultiply(MatrixOperationSide side, TransposeOperation trans, int m, int n, int k, Array2D<Complex<T>> a, Array1D<Complex<T>> tau, Array2D<Complex<T>> c, out int info)
@@ -84,12 +84,12 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			int blockSize = System.Math.Min(64, BO<T>.Z(1, "ZUNMQR", options, m, n, k, -1));
 			int lwork = System.Math.Max(1, order) * blockSize;
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(lwork);
-			GenericLapackRoutines<T>.Unmqr(side, trans, m, n, k, a, tau, c, work, lwork, out info);
+			BO<T>.Unmqr(side, trans, m, n, k, a, tau, c, work, lwork, out info);
 		}
 
 		public override void TriangularSolve(MatrixTriangle storageTriangle, TransposeOperation trans, MatrixDiagonal diag, int n, int nrhs, Array2D<Complex<T>> a, Array2D<Complex<T>> b, out int info)
 		{
-			GenericLapackRoutines<T>.Trtrs(storageTriangle, trans, diag, n, nrhs, a, b, out info);
+			BO<T>.Trtrs(storageTriangle, trans, diag, n, nrhs, a, b, out info);
 		}
 
 		public override void TriangularInvert(MatrixTriangle storageTriangle, MatrixDiagonal diag, int n, Array2D<Complex<T>> a, out int info)
@@ -101,17 +101,17 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 		{
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(2 * n);
 			Array1D<T> rwork = new Array1D<T>(n);
-			GenericLapackRoutines<T>.Trcon(norm, storageTriangle, diag, n, a, out rcond, work, rwork, out info);
+			BO<T>.Trcon(norm, storageTriangle, diag, n, a, out rcond, work, rwork, out info);
 		}
 
 		public override void CholeskyDecompose(MatrixTriangle storageTriangle, int n, Array2D<Complex<T>> a, out int info)
 		{
-			GenericLapackRoutines<T>.Potrf(storageTriangle, n, a, out info);
+			BO<T>.Potrf(storageTriangle, n, a, out info);
 		}
 
 		public override void CholeskyInvert(MatrixTriangle storageTriangle, int n, Array2D<Complex<T>> a, out int info)
 		{
-			GenericLapackRoutines<T>.Potri(storageTriangle, n, a, out info);
+			BO<T>.Potri(storageTriangle, n, a, out info);
 		}
 
 		public override void CholeskySolve(MatrixTriangle storageTriangle, int n, int nrhs, Array2D<Complex<T>> a, Array2D<Complex<T>> b, out int info)
@@ -123,7 +123,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 		{
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(2 * n);
 			Array1D<T> rwork = new Array1D<T>(n);
-			GenericLapackRoutines<T>.Pocon(storageTriangle, n, a, aNorm, out rcond, work, rwork, out info);
+			BO<T>.Pocon(storageTriangle, n, a, aNorm, out rcond, work, rwork, out info);
 		}
 
 		public override void HermitianDecompose(MatrixTriangle storageTriangle, int n, Array2D<Complex<T>> a, Array1D<int> ipiv, out int info)
@@ -136,7 +136,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 
 		public override void HermitianSolve(MatrixTriangle storageTriangle, int n, int nrhs, Array2D<Complex<T>> a, Array1D<int> ipiv, Array2D<Complex<T>> b, out int info)
 		{
-			GenericLapackRoutines<T>.Hetrs(storageTriangle, n, nrhs, a, ipiv, b, out info);
+			BO<T>.Hetrs(storageTriangle, n, nrhs, a, ipiv, b, out info);
 		}
 
 		public override void HermitianInvert(MatrixTriangle storageTriangle, int n, Array2D<Complex<T>> a, Array1D<int> ipiv, out int info)
@@ -165,12 +165,12 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			// Passing -1 as lwork asks Gesdd only for the optimal workspace size, which it returns
 			// in work[0]. The second call does the actual decomposition with a buffer of that
 			// size.
-			GenericLapackRoutines<T>.Gesdd(jobz, m, n, a, s, u, vt, work, -1, rwork, iwork, out info);
+			BO<T>.Gesdd(jobz, m, n, a, s, u, vt, work, -1, rwork, iwork, out info);
 			// The size is read back from the complex element as a whole. The eigenvalue routines
 			// below read it from the real part.
 			int lwork = Operations<Complex<T>>.ToInt32.Invoke(work[0]);
 			work = new Array1D<Complex<T>>(lwork);
-			GenericLapackRoutines<T>.Gesdd(jobz, m, n, a, s, u, vt, work, lwork, rwork, iwork, out info);
+			BO<T>.Gesdd(jobz, m, n, a, s, u, vt, work, lwork, rwork, iwork, out info);
 		}
 
 		public override void HermitianEigenvalueDecompose(char jobz, MatrixTriangle uplo, int n, Array2D<Complex<T>> a, Array1D<T> w, out int info)
@@ -180,14 +180,14 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			Array1D<int> iwork = new Array1D<int>(1);
 			// All three buffers are queried at once by passing -1 for each length. Each optimal
 			// length comes back in element 0 of its own array.
-			GenericLapackRoutines<T>.Heevd(jobz, uplo, n, a, w, work, -1, rwork, -1, iwork, -1, out info);
+			BO<T>.Heevd(jobz, uplo, n, a, w, work, -1, rwork, -1, iwork, -1, out info);
 			int lwork = Operations<T>.ToInt32.Invoke(work[0].Re);
 			work = new Array1D<Complex<T>>(lwork);
 			int lrwork = Operations<T>.ToInt32.Invoke(rwork[0]);
 			rwork = new Array1D<T>(lrwork);
 			int liwork = iwork[0];
 			iwork = new Array1D<int>(liwork);
-			GenericLapackRoutines<T>.Heevd(jobz, uplo, n, a, w, work, lwork, rwork, lrwork, iwork, liwork, out info);
+			BO<T>.Heevd(jobz, uplo, n, a, w, work, lwork, rwork, lrwork, iwork, liwork, out info);
 		}
 
 		public override void EigenvalueDecompose(char jobvl, char jobvr, int n, Array2D<Complex<T>> a, Array1D<Complex<T>> w, Array2D<Complex<T>> vl, Array2D<Complex<T>> vr, out int info)
@@ -196,20 +196,20 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			Array1D<T> rwork = new Array1D<T>(2 * n);
 			// This is a workspace query only. rwork already has its final size of 2n, because only
 			// work is resized after the query.
-			GenericLapackRoutines<T>.Geev(jobvl, jobvr, n, a, w, vl, vr, work, -1, rwork, out info);
+			BO<T>.Geev(jobvl, jobvr, n, a, w, vl, vr, work, -1, rwork, out info);
 			int lwork = Operations<T>.ToInt32.Invoke(work[0].Re);
 			work = new Array1D<Complex<T>>(lwork);
-			GenericLapackRoutines<T>.Geev(jobvl, jobvr, n, a, w, vl, vr, work, lwork, rwork, out info);
+			BO<T>.Geev(jobvl, jobvr, n, a, w, vl, vr, work, lwork, rwork, out info);
 		}
 
 		public override void BandLUDecompose(int m, int n, int kl, int ku, Array2D<Complex<T>> ab, Array1D<int> ipiv, out int info)
 		{
-			GenericLapackRoutines<T>.Gbtrf(m, n, kl, ku, ab, ipiv, out info);
+			BO<T>.Gbtrf(m, n, kl, ku, ab, ipiv, out info);
 		}
 
 		public override void BandLUSolve(TransposeOperation trans, int n, int kl, int ku, int nrhs, Array2D<Complex<T>> ab, Array1D<int> ipiv, Array2D<Complex<T>> b, out int info)
 		{
-			GenericLapackRoutines<T>.Gbtrs(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
+			BO<T>.Gbtrs(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
 		}
 
 		public override void BandLUEstimateCondition(MatrixNorm norm, int n, int kl, int ku, Array2D<Complex<T>> ab, Array1D<int> ipiv, T anorm, out T rcond, out int info)
@@ -221,19 +221,19 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 
 		public override void BandCholeskyDecompose(MatrixTriangle uplo, int n, int kd, Array2D<Complex<T>> ab, out int info)
 		{
-			GenericLapackRoutines<T>.Pbtrf(uplo, n, kd, ab, out info);
+			BO<T>.Pbtrf(uplo, n, kd, ab, out info);
 		}
 
 		public override void BandCholeskySolve(MatrixTriangle uplo, int n, int kd, int nrhs, Array2D<Complex<T>> ab, Array2D<Complex<T>> b, out int info)
 		{
-			GenericLapackRoutines<T>.Pbtrs(uplo, n, kd, nrhs, ab, b, out info);
+			BO<T>.Pbtrs(uplo, n, kd, nrhs, ab, b, out info);
 		}
 
 		public override void BandCholeskyEstimateCondition(MatrixTriangle uplo, int n, int kd, Array2D<Complex<T>> ab, T anorm, out T rcond, out int info)
 		{
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(2 * n);
 			Array1D<T> rwork = new Array1D<T>(n);
-			GenericLapackRoutines<T>.Pbcon(uplo, n, kd, ab, anorm, out rcond, work, rwork, out info);
+			BO<T>.Pbcon(uplo, n, kd, ab, anorm, out rcond, work, rwork, out info);
 		}
 
 		#endregion
@@ -267,7 +267,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)m * n))
 				nativeOperations.LUDecompose(m, n, a, ipiv, out info);
 			else
-				GenericLapackRoutines<T>.Getrf(m, n, a, ipiv, out info);
+				BO<T>.Getrf(m, n, a, ipiv, out info);
 		}
 
 		public override void LUSolve(TransposeOperation trans, int n, int nrhs, Array2D<T> a, Array1D<int> ipiv, Array2D<T> b, out int info)
@@ -275,7 +275,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)n * n))
 				nativeOperations.LUSolve(trans, n, nrhs, a, ipiv, b, out info);
 			else
-				GenericLapackRoutines<T>.Getrs(trans, n, nrhs, a, ipiv, b, out info);
+				BO<T>.Getrs(trans, n, nrhs, a, ipiv, b, out info);
 		}
 
 		public override void LUInvert(int n, Array2D<T> a, Array1D<int> ipiv, out int info)
@@ -290,7 +290,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 				int blockSize = BO<T>.Z(1, "DGETRI", " ", n, -1, -1, -1);
 				int lwork = n * blockSize;
 				Array1D<T> work = new Array1D<T>(lwork);
-				GenericLapackRoutines<T>.Getri(n, a, ipiv, work, lwork, out info);
+				BO<T>.Getri(n, a, ipiv, work, lwork, out info);
 			}
 		}
 
@@ -300,7 +300,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			// a real rwork.
 			Array1D<T> work = new Array1D<T>(4 * n);
 			Array1D<int> iwork = new Array1D<int>(n);
-			GenericLapackRoutines<T>.Gecon(norm, n, a, anorm, out rcond, work, iwork, out info);
+			BO<T>.Gecon(norm, n, a, anorm, out rcond, work, iwork, out info);
 		}
 
 		public override void QRDecompose(int m, int n, Array2D<T> a, Array1D<T> tau, out int info)
@@ -314,7 +314,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 				int blockSize = BO<T>.Z(1, "DGEQRF", " ", m, n, -1, -1);
 				int lwork = n * blockSize;
 				Array1D<T> work = new Array1D<T>(lwork);
-				GenericLapackRoutines<T>.Geqrf(m, n, a, tau, work, lwork, out info);
+				BO<T>.Geqrf(m, n, a, tau, work, lwork, out info);
 			}
 		}
 
@@ -340,7 +340,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 					lwork = 2 * n + (n + 1) * blockSize;
 				}
 				Array1D<T> work = new Array1D<T>(lwork);
-				GenericLapackRoutines<T>.Geqp3(m, n, a, jpvt, tau, work, lwork, out info);
+				BO<T>.Geqp3(m, n, a, jpvt, tau, work, lwork, out info);
 			}
 		}
 
@@ -401,7 +401,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)n * n * nrhs))
 				nativeOperations.TriangularSolve(storageTriangle, trans, diag, n, nrhs, a, b, out info);
 			else
-				GenericLapackRoutines<T>.Trtrs(storageTriangle, trans, diag, n, nrhs, a, b, out info);
+				BO<T>.Trtrs(storageTriangle, trans, diag, n, nrhs, a, b, out info);
 		}
 
 		public override void TriangularEstimateCondition(MatrixNorm norm, MatrixTriangle storageTriangle, MatrixDiagonal diag, int n, Array2D<T> a, out T rcond, out int info)
@@ -414,7 +414,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			{
 				Array1D<T> work = new Array1D<T>(3 * n);
 				Array1D<int> iwork = new Array1D<int>(n);
-				GenericLapackRoutines<T>.Trcon(norm, storageTriangle, diag, n, a, out rcond, work, iwork, out info);
+				BO<T>.Trcon(norm, storageTriangle, diag, n, a, out rcond, work, iwork, out info);
 			}
 		}
 
@@ -428,7 +428,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			{
 				Array1D<T> work = new Array1D<T>(3 * n);
 				Array1D<int> iwork = new Array1D<int>(n);
-				GenericLapackRoutines<T>.Pocon(storageTriangle, n, a, anorm, out rcond, work, iwork, out info);
+				BO<T>.Pocon(storageTriangle, n, a, anorm, out rcond, work, iwork, out info);
 			}
 		}
 
@@ -437,7 +437,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)n * n * n))
 				nativeOperations.CholeskyDecompose(storageTriangle, n, a, out info);
 			else
-				GenericLapackRoutines<T>.Potrf(storageTriangle, n, a, out info);
+				BO<T>.Potrf(storageTriangle, n, a, out info);
 		}
 
 		public override void CholeskyInvert(MatrixTriangle storageTriangle, int n, Array2D<T> a, out int info)
@@ -445,7 +445,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)n * n * n))
 				nativeOperations.CholeskyInvert(storageTriangle, n, a, out info);
 			else
-				GenericLapackRoutines<T>.Potri(storageTriangle, n, a, out info);
+				BO<T>.Potri(storageTriangle, n, a, out info);
 		}
 
 		public override void CholeskySolve(MatrixTriangle storageTriangle, int n, int nrhs, Array2D<T> a, Array2D<T> b, out int info)
@@ -453,7 +453,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)n * n * nrhs))
 				nativeOperations.CholeskySolve(storageTriangle, n, nrhs, a, b, out info);
 			else
-				GenericLapackRoutines<T>.Potrs(storageTriangle, n, nrhs, a, b, out info);
+				BO<T>.Potrs(storageTriangle, n, nrhs, a, b, out info);
 		}
 
 		public override void SingularValueDecompose(char jobz, int m, int n, Array2D<T> a, Array1D<T> s, Array2D<T> u, Array2D<T> vt, out int info)
@@ -470,10 +470,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 				Array1D<T> work = new Array1D<T>(1);
 				// This is a workspace-size query. The optimal length comes back in work[0] and is
 				// used for the real call.
-				GenericLapackRoutines<T>.Gesdd(jobz, m, n, a, s, u, vt, work, -1, iwork, out info);
+				BO<T>.Gesdd(jobz, m, n, a, s, u, vt, work, -1, iwork, out info);
 				int lwork = Operations<T>.ToInt32.Invoke(work[0]);
 				work = new Array1D<T>(lwork);
-				GenericLapackRoutines<T>.Gesdd(jobz, m, n, a, s, u, vt, work, lwork, iwork, out info);
+				BO<T>.Gesdd(jobz, m, n, a, s, u, vt, work, lwork, iwork, out info);
 			}
 		}
 
@@ -483,7 +483,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)m * n * (kl + ku)))
 				nativeOperations.BandLUDecompose(m, n, kl, ku, ab, ipiv, out info);
 			else
-				GenericLapackRoutines<T>.Gbtrf(m, n, kl, ku, ab, ipiv, out info);
+				BO<T>.Gbtrf(m, n, kl, ku, ab, ipiv, out info);
 		}
 
 		public override void BandLUSolve(TransposeOperation trans, int n, int kl, int ku, int nrhs, Array2D<T> ab, Array1D<int> ipiv, Array2D<T> b, out int info)
@@ -491,7 +491,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)n * nrhs * (kl + ku)))
 				nativeOperations.BandLUSolve(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
 			else
-				GenericLapackRoutines<T>.Gbtrs(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
+				BO<T>.Gbtrs(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
 		}
 
 		public override void BandLUEstimateCondition(MatrixNorm norm, int n, int kl, int ku, Array2D<T> ab, Array1D<int> ipiv, T anorm, out T rcond, out int info)
@@ -504,7 +504,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			{
 				Array1D<T> work = new Array1D<T>(4 * n);
 				Array1D<int> iwork = new Array1D<int>(n);
-				GenericLapackRoutines<T>.Gbcon(norm, n, kl, ku, ab, ipiv, anorm, out rcond, work, iwork, out info);
+				BO<T>.Gbcon(norm, n, kl, ku, ab, ipiv, anorm, out rcond, work, iwork, out info);
 			}
 		}
 
@@ -513,7 +513,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)n * nrhs * kd))
 				nativeOperations.BandTriangularSolve(storageTriangle, trans, diag, n, kd, nrhs, ab, b, out info);
 			else
-				GenericLapackRoutines<T>.Tbtrs(storageTriangle, trans, diag, n, kd, nrhs, ab, b, out info);
+				BO<T>.Tbtrs(storageTriangle, trans, diag, n, kd, nrhs, ab, b, out info);
 		}
 
 		public override void BandCholeskyDecompose(MatrixTriangle storageTriangle, int n, int kd, Array2D<T> ab, out int info)
@@ -521,7 +521,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)n * n * kd))
 				nativeOperations.BandCholeskyDecompose(storageTriangle, n, kd, ab, out info);
 			else
-				GenericLapackRoutines<T>.Pbtrf(storageTriangle, n, kd, ab, out info);
+				BO<T>.Pbtrf(storageTriangle, n, kd, ab, out info);
 		}
 
 		public override void BandCholeskySolve(MatrixTriangle storageTriangle, int n, int kd, int nrhs, Array2D<T> ab, Array2D<T> b, out int info)
@@ -529,7 +529,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)n * nrhs * kd))
 				nativeOperations.BandCholeskySolve(storageTriangle, n, kd, nrhs, ab, b, out info);
 			else
-				GenericLapackRoutines<T>.Pbtrs(storageTriangle, n, kd, nrhs, ab, b, out info);
+				BO<T>.Pbtrs(storageTriangle, n, kd, nrhs, ab, b, out info);
 		}
 
 		public override void BandCholeskyEstimateCondition(MatrixTriangle storageTriangle, int n, int kd, Array2D<T> ab, T aNorm, out T rcond, out int info)
@@ -542,7 +542,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			{
 				Array1D<T> work = new Array1D<T>(3 * n);
 				Array1D<int> iwork = new Array1D<int>(n);
-				GenericLapackRoutines<T>.Pbcon(storageTriangle, n, kd, ab, aNorm, out rcond, work, iwork, out info);
+				BO<T>.Pbcon(storageTriangle, n, kd, ab, aNorm, out rcond, work, iwork, out info);
 			}
 		}
 
@@ -588,10 +588,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 				Array1D<T> work = new Array1D<T>(1);
 				// The query call fills only work[0]. The arrays wr, wi, vl and vr are filled by
 				// the second call.
-				GenericLapackRoutines<T>.Geev(jobvl, jobvr, n, a, wr, wi, vl, vr, work, -1, out info);
+				BO<T>.Geev(jobvl, jobvr, n, a, wr, wi, vl, vr, work, -1, out info);
 				int lwork = Operations<T>.ToInt32.Invoke(work[0]);
 				work = new Array1D<T>(lwork);
-				GenericLapackRoutines<T>.Geev(jobvl, jobvr, n, a, wr, wi, vl, vr, work, lwork, out info);
+				BO<T>.Geev(jobvl, jobvr, n, a, wr, wi, vl, vr, work, lwork, out info);
 			}
 		}
 
