@@ -55,7 +55,7 @@ namespace Extreme
           return -1021.0;
         case 'U':
         case 'u':
-          return 2.225073858507201E-308;
+          return 2.2250738585072014E-308;
         case 'L':
         case 'l':
           return 1024.0;
@@ -64,7 +64,7 @@ namespace Extreme
           return double.MaxValue;
         case 'S':
         case 's':
-          return 2.225073858507201E-308;
+          return 2.2250738585072014E-308;
         default:
           return double.NaN;
       }
