@@ -8,8 +8,8 @@ namespace Extreme
 {
     /// <summary>
     /// The routines that the generalized SVD (DGGSVD and its preprocessing DGGSVP in BO.18) calls
-    /// and no other part holds: DGEQR2, DGERQ2, DORMR2, DLAPMT, DGEQPF, DLASV2, DLAGS2, DLAPLL
-    /// and DTGSJA. Pivots are 1-based, as in the other parts.
+    /// and no other part holds: DGEQR2, DGERQ2, DORMR2, DLAPMT, DGEQPF, DLASV2 (V, which BO.4
+    /// calls too), DLAGS2, DLAPLL and DTGSJA. Pivots are 1-based, as in the other parts.
     /// </summary>
     internal partial class BO<A>
     {
@@ -266,7 +266,7 @@ namespace Extreme
         /// DLASV2: the SVD of the 2 by 2 upper triangular matrix [f g; 0 h]:
         /// [csl snl; -snl csl] [f g; 0 h] [csr -snr; snr csr] = [ssmax 0; 0 ssmin].
         /// </summary>
-        public static void DLASV2(A f, A g, A h, out A ssmin, out A ssmax, out A snr, out A csr, out A snl, out A csl)
+        public static void V(A f, A g, A h, out A ssmin, out A ssmax, out A snr, out A csr, out A snl, out A csl)
         {
             A zero = Operations<A>.Zero, one = Operations<A>.One, two = Operations<A>.FromInt32(2);
             A ft = f, fa = Operations<A>.Abs(ft), ht = h, ha = Operations<A>.Abs(h);
@@ -386,7 +386,7 @@ namespace Extreme
             if (upper)
             {
                 A b = Operations<A>.Subtract(Operations<A>.Multiply(a2, b1), Operations<A>.Multiply(a1, b2));
-                DLASV2(a, b, d, out s1, out s2, out snr, out csr, out snl, out csl);
+                V(a, b, d, out s1, out s2, out snr, out csr, out snl, out csl);
                 if (Operations<A>.GreaterThanOrEqual(Operations<A>.Abs(csl), Operations<A>.Abs(snl)) || Operations<A>.GreaterThanOrEqual(Operations<A>.Abs(csr), Operations<A>.Abs(snr)))
                 {
                     A ua11r = Operations<A>.Multiply(csl, a1);
@@ -423,7 +423,7 @@ namespace Extreme
             else
             {
                 A c = Operations<A>.Subtract(Operations<A>.Multiply(a2, b3), Operations<A>.Multiply(a3, b2));
-                DLASV2(a, c, d, out s1, out s2, out snr, out csr, out snl, out csl);
+                V(a, c, d, out s1, out s2, out snr, out csr, out snl, out csl);
                 if (Operations<A>.GreaterThanOrEqual(Operations<A>.Abs(csr), Operations<A>.Abs(snr)) || Operations<A>.GreaterThanOrEqual(Operations<A>.Abs(csl), Operations<A>.Abs(snl)))
                 {
                     A ua21 = Operations<A>.Add(Operations<A>.Negate(Operations<A>.Multiply(snr, a1)), Operations<A>.Multiply(csr, a2));
