@@ -265,6 +265,8 @@ namespace Extreme
         /// <summary>
         /// DLASV2: the SVD of the 2 by 2 upper triangular matrix [f g; 0 h]:
         /// [csl snl; -snl csl] [f g; 0 h] [csr -snr; snr csr] = [ssmax 0; 0 ssmin].
+        /// BO.12 (out of the build until DBDSQR and DLASD1 exist) holds the same routine under
+        /// this name; this copy goes when BO.12 comes in.
         /// </summary>
         public static void V(A f, A g, A h, out A ssmin, out A ssmax, out A snr, out A csr, out A snl, out A csl)
         {
