@@ -1,0 +1,127 @@
+using System;
+using Extreme.Collections;
+using Extreme.Mathematics;
+using Extreme.Mathematics.Generic;
+
+namespace Extreme
+{
+    /// <summary>
+    /// The real LU routines that GenericLapack calls as BO&lt;T&gt;.Getrf and Getrs (DGETF2,
+    /// DGETRF, DGETRS), in the form of RQ's double ones. Pivots are 1-based.
+    /// </summary>
+    internal partial class BO<A>
+    {
+        /// <summary>
+        /// DGETF2: A = P*L*U by partial pivoting, one column at a time. info = j > 0 when U[j-1,j-1]
+        /// is exactly zero (the factorization still completes).
+        /// </summary>
+        public static void Getf2(int m, int n, Array2D<A> a, Array1D<int> ipiv, out int info)
+        {
+            info = 0;
+            if (m < 0) info = -1;
+            else if (n < 0) info = -2;
+            else if (a.LeadingDimension < Math.Max(1, m)) info = -4;
+            if (info != 0)
+            {
+                CoreImplementations<A>.Blas.XERBLA("DGETF2", -info);
+                return;
+            }
+            if (m == 0 || n == 0) return;
+            A safeMinimum = BO<A>.DLAMCH('S');
+            for (int j = 0; j < Math.Min(m, n); j++)
+            {
+                int pivot = j + CoreImplementations<A>.Blas.AbsoluteMaxIndex(m - j, a.ColumnFrom(j, j));
+                ipiv[j] = pivot + 1;
+                if (Operations<A>.NotEqualTo(a[pivot, j], Operations<A>.Zero))
+                {
+                    if (pivot != j) CoreImplementations<A>.Blas.Swap(n, a.Row(j), a.Row(pivot));
+                    if (j + 1 < m)
+                    {
+                        // Below the safe minimum 1/pivot may overflow, so each entry is divided.
+                        if (Operations<A>.GreaterThanOrEqual(Operations<A>.Abs(a[j, j]), safeMinimum))
+                            CoreImplementations<A>.Blas.MultiplyInPlace(m - j - 1, Operations<A>.Divide(Operations<A>.One, a[j, j]), a.ColumnFrom(j + 1, j));
+                        else
+                            for (int i = j + 1; i < m; i++) a[i, j] = Operations<A>.Divide(a[i, j], a[j, j]);
+                    }
+                }
+                else if (info == 0)
+                    info = j + 1;
+                if (j + 1 < Math.Min(m, n))
+                    CoreImplementations<A>.Blas.RankUpdate(m - j - 1, n - j - 1, Operations<A>.MinusOne, a.ColumnFrom(j + 1, j), a.RowFrom(j, j + 1), a.From(j + 1, j + 1));
+            }
+        }
+
+        /// <summary>
+        /// DGETRF: A = P*L*U by partial pivoting, in blocks of the size ILAENV gives for DGETRF.
+        /// </summary>
+        public static void Getrf(int m, int n, Array2D<A> a, Array1D<int> ipiv, out int info)
+        {
+            info = 0;
+            if (m < 0) info = -1;
+            else if (n < 0) info = -2;
+            else if (a.LeadingDimension < Math.Max(1, m)) info = -4;
+            if (info != 0)
+            {
+                CoreImplementations<A>.Blas.XERBLA("DGETRF", -info);
+                return;
+            }
+            if (m == 0 || n == 0) return;
+            int nb = BO<A>.Z(1, "DGETRF", " ", m, n, -1, -1);
+            int mn = Math.Min(m, n);
+            if (nb <= 1 || nb >= mn)
+            {
+                Getf2(m, n, a, ipiv, out info);
+                return;
+            }
+            for (int j = 0; j < mn; j += nb)
+            {
+                int jb = Math.Min(mn - j, nb);
+                int blockInfo;
+                Getf2(m - j, jb, a.From(j, j), ipiv.From(j), out blockInfo);
+                if (info == 0 && blockInfo > 0) info = blockInfo + j;
+                for (int i = j; i < Math.Min(m, j + jb); i++) ipiv[i] = j + ipiv[i];
+                // The panel's interchanges go to the columns on its left, then to those on its right.
+                BO<A>.O(j, a, j + 1, j + jb, ipiv, 1);
+                if (j + jb < n)
+                {
+                    BO<A>.O(n - j - jb, a.From(0, j + jb), j + 1, j + jb, ipiv, 1);
+                    CoreImplementations<A>.Blas.TriangularSolveInPlace(MatrixOperationSide.Left, MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.UnitDiagonal, jb, n - j - jb, Operations<A>.One, a.From(j, j), a.From(j, j + jb));
+                    if (j + jb < m)
+                        CoreImplementations<A>.Blas.MultiplyAndAddInPlace(TransposeOperation.None, TransposeOperation.None, m - j - jb, n - j - jb, jb, Operations<A>.MinusOne, a.From(j + jb, j), a.From(j, j + jb), Operations<A>.One, a.From(j + jb, j + jb));
+                }
+            }
+        }
+
+        /// <summary>
+        /// DGETRS: solves A*X = B or A'*X = B in place in b with the factors from Getrf.
+        /// </summary>
+        public static void Getrs(TransposeOperation trans, int n, int nrhs, Array2D<A> a, Array1D<int> ipiv, Array2D<A> b, out int info)
+        {
+            info = 0;
+            bool notrans = trans == TransposeOperation.None;
+            if (!notrans && trans != TransposeOperation.Transpose && trans != TransposeOperation.ConjugateTranspose) info = -1;
+            else if (n < 0) info = -2;
+            else if (nrhs < 0) info = -3;
+            else if (a.LeadingDimension < Math.Max(1, n)) info = -5;
+            else if (b.LeadingDimension < Math.Max(1, n)) info = -8;
+            if (info != 0)
+            {
+                CoreImplementations<A>.Blas.XERBLA("DGETRS", -info);
+                return;
+            }
+            if (n == 0 || nrhs == 0) return;
+            if (notrans)
+            {
+                BO<A>.O(nrhs, b, 1, n, ipiv, 1);
+                CoreImplementations<A>.Blas.TriangularSolveInPlace(MatrixOperationSide.Left, MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.UnitDiagonal, n, nrhs, Operations<A>.One, a, b);
+                CoreImplementations<A>.Blas.TriangularSolveInPlace(MatrixOperationSide.Left, MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, n, nrhs, Operations<A>.One, a, b);
+            }
+            else
+            {
+                CoreImplementations<A>.Blas.TriangularSolveInPlace(MatrixOperationSide.Left, MatrixTriangle.Upper, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, n, nrhs, Operations<A>.One, a, b);
+                CoreImplementations<A>.Blas.TriangularSolveInPlace(MatrixOperationSide.Left, MatrixTriangle.Lower, TransposeOperation.Transpose, MatrixDiagonal.UnitDiagonal, n, nrhs, Operations<A>.One, a, b);
+                BO<A>.O(nrhs, b, 1, n, ipiv, -1);
+            }
+        }
+    }
+}

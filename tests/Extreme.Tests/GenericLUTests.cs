@@ -1,0 +1,32 @@
+using Extreme.Collections;
+using Extreme.Mathematics;
+using Extreme.Mathematics.Generic;
+using Extreme.Mathematics.Generic.LinearAlgebra.Implementation;
+using Xunit;
+
+namespace Extreme.Tests
+{
+    public class GenericLUTests
+    {
+        [Fact]
+        public void GenericLUSolvesWithRowInterchanges()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // A = [2 1 1; 4 3 3; 8 7 9] (by columns); A x = [4 10 24] and A' y = [14 11 13] have
+            // x = y = [1 1 1]. The first pivot is row 3 (8).
+            var a = new Array2D<double>(new double[] { 2, 4, 8, 1, 3, 7, 1, 3, 9 }, 0, 3);
+            var ipiv = new Array1D<int>(3);
+            BO<double>.Getrf(3, 3, a, ipiv, out int info);
+            Assert.Equal(0, info);
+            Assert.Equal(3, ipiv[0]);
+            var b = new Array2D<double>(new double[] { 4, 10, 24, 14, 11, 13 }, 0, 3);
+            BO<double>.Getrs(TransposeOperation.None, 3, 1, a, ipiv, b, out info);
+            BO<double>.Getrs(TransposeOperation.Transpose, 3, 1, a, ipiv, b.From(0, 1), out info);
+            for (int i = 0; i < 3; i++)
+            {
+                Assert.Equal(1.0, b[i, 0], 12);
+                Assert.Equal(1.0, b[i, 1], 12);
+            }
+        }
+    }
+}
