@@ -28,5 +28,24 @@ namespace Extreme.Tests
                 Assert.Equal(1.0, b[i, 1], 12);
             }
         }
+
+        [Fact]
+        public void GenericCholeskySolvesAndStopsAtANonPositivePivot()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // A = [4 2; 2 3] = L L' with L = [2 0; 1 sqrt(2)]; A x = [6 5] has x = [1 1].
+            var a = new Array2D<double>(new double[] { 4, 2, 2, 3 }, 0, 2);
+            BO<double>.Potrf(MatrixTriangle.Lower, 2, a, out int info);
+            Assert.Equal(0, info);
+            Assert.Equal(System.Math.Sqrt(2), a[1, 1], 14);
+            var b = new Array2D<double>(new double[] { 6, 5 }, 0, 2);
+            BO<double>.Potrs(MatrixTriangle.Lower, 2, 1, a, b, out info);
+            Assert.Equal(1.0, b[0, 0], 12);
+            Assert.Equal(1.0, b[1, 0], 12);
+            // [1 2; 2 1] is indefinite: the second leading minor is -3.
+            var c = new Array2D<double>(new double[] { 1, 2, 2, 1 }, 0, 2);
+            BO<double>.Potrf(MatrixTriangle.Upper, 2, c, out info);
+            Assert.Equal(2, info);
+        }
     }
 }

@@ -491,7 +491,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)n * nrhs * (kl + ku)))
 				nativeOperations.BandLUSolve(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
 			else
-				BO<T>.Gbtrs(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
+				BO<T>.AB(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
 		}
 
 		public override void BandLUEstimateCondition(MatrixNorm norm, int n, int kl, int ku, Array2D<T> ab, Array1D<int> ipiv, T anorm, out T rcond, out int info)
