@@ -6,8 +6,8 @@ using Extreme.Mathematics.Generic;
 namespace Extreme
 {
     /// <summary>
-    /// The real LU routines that GenericLapack calls as BO&lt;T&gt;.Getrf and Getrs (DGETF2,
-    /// DGETRF, DGETRS), in the form of RQ's double ones. Pivots are 1-based.
+    /// The real LU routines that GenericLapack calls as BO&lt;T&gt;.Getrf, Getrs and Getri (DGETF2,
+    /// DGETRF, DGETRS, DGETRI), in the form of RQ's double ones. Pivots are 1-based.
     /// </summary>
     internal partial class BO<A>
     {
@@ -122,6 +122,81 @@ namespace Extreme
                 CoreImplementations<A>.Blas.TriangularSolveInPlace(MatrixOperationSide.Left, MatrixTriangle.Lower, TransposeOperation.Transpose, MatrixDiagonal.UnitDiagonal, n, nrhs, Operations<A>.One, a, b);
                 BO<A>.O(nrhs, b, 1, n, ipiv, -1);
             }
+        }
+
+        /// <summary>
+        /// DGETRI: the inverse of A from the factors of Getrf: inv(U) by DTRTRI, then inv(A)*L =
+        /// inv(U) is solved for inv(A), and the column interchanges undo P. lwork = -1 asks for
+        /// the optimal size in work[0].
+        /// </summary>
+        public static void Getri(int n, Array2D<A> a, Array1D<int> ipiv, Array1D<A> work, int lwork, out int info)
+        {
+            var blas = CoreImplementations<A>.Blas;
+            info = 0;
+            int nb = BO<A>.Z(1, "DGETRI", " ", n, -1, -1, -1);
+            work[0] = Operations<A>.FromInt32(n * nb);
+            bool query = lwork == -1;
+            if (n < 0) info = -1;
+            else if (a.LeadingDimension < Math.Max(1, n)) info = -3;
+            else if (lwork < Math.Max(1, n) && !query) info = -6;
+            if (info != 0)
+            {
+                blas.XERBLA("DGETRI", -info);
+                return;
+            }
+            if (query || n == 0) return;
+            BO<A>.V(MatrixTriangle.Upper, MatrixDiagonal.NonUnitDiagonal, n, a, out info);
+            if (info > 0) return;
+            int nbmin = 2, ldwork = n, iws;
+            if (nb > 1 && nb < n)
+            {
+                iws = Math.Max(ldwork * nb, 1);
+                if (lwork < iws)
+                {
+                    nb = lwork / ldwork;
+                    nbmin = Math.Max(2, BO<A>.Z(2, "DGETRI", " ", n, -1, -1, -1));
+                }
+            }
+            else
+                iws = n;
+            if (nb < nbmin || nb >= n)
+            {
+                // Unblocked: one column of L at a time.
+                for (int j = n - 2; j >= 0; j--)
+                {
+                    for (int i = j + 1; i < n; i++)
+                    {
+                        work[i] = a[i, j];
+                        a[i, j] = Operations<A>.Zero;
+                    }
+                    blas.MultiplyAndAddInPlace(TransposeOperation.None, n, n - j - 1, Operations<A>.MinusOne, a.From(0, j + 1), work.From(j + 1), Operations<A>.One, a.Column(j));
+                }
+            }
+            else
+            {
+                int nn = (n - 1) / nb * nb;
+                for (int j = nn; j >= 0; j -= nb)
+                {
+                    int jb = Math.Min(nb, n - j);
+                    for (int jj = j; jj < j + jb; jj++)
+                    {
+                        for (int i = jj + 1; i < n; i++)
+                        {
+                            work[i + (jj - j) * ldwork] = a[i, jj];
+                            a[i, jj] = Operations<A>.Zero;
+                        }
+                    }
+                    if (j + jb < n)
+                        blas.MultiplyAndAddInPlace(TransposeOperation.None, TransposeOperation.None, n, jb, n - j - jb, Operations<A>.MinusOne, a.From(0, j + jb), work.AsArray2DFrom(j + jb, ldwork), Operations<A>.One, a.From(0, j));
+                    blas.TriangularSolveInPlace(MatrixOperationSide.Right, MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.UnitDiagonal, n, jb, Operations<A>.One, work.AsArray2DFrom(j, ldwork), a.From(0, j));
+                }
+            }
+            for (int j = n - 2; j >= 0; j--)
+            {
+                int jp = ipiv[j] - 1;
+                if (jp != j) blas.Swap(n, a.Column(j), a.Column(jp));
+            }
+            work[0] = Operations<A>.FromInt32(iws);
         }
     }
 }

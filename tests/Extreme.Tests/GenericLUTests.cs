@@ -47,5 +47,38 @@ namespace Extreme.Tests
             BO<double>.Potrf(MatrixTriangle.Upper, 2, c, out info);
             Assert.Equal(2, info);
         }
+
+        [Fact]
+        public void GenericLUInverseTimesTheMatrixIsTheIdentity()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            double[] values = { 2, 4, 8, 1, 3, 7, 1, 3, 9 };
+            var a = new Array2D<double>((double[])values.Clone(), 0, 3);
+            var ipiv = new Array1D<int>(3);
+            BO<double>.Getrf(3, 3, a, ipiv, out int info);
+            BO<double>.Getri(3, a, ipiv, new Array1D<double>(3 * 64), 3 * 64, out info);
+            Assert.Equal(0, info);
+            for (int i = 0; i < 3; i++)
+                for (int j = 0; j < 3; j++)
+                {
+                    double sum = 0;
+                    for (int l = 0; l < 3; l++) sum += a[i, l] * values[l + 3 * j];
+                    Assert.Equal(i == j ? 1.0 : 0.0, sum, 12);
+                }
+        }
+
+        [Fact]
+        public void GenericQRGivesTheTriangleOfTheNormalEquations()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // A = [3 1; 4 2; 0 2] (by columns): A'A = [25 11; 11 9] = R'R.
+            var a = new Array2D<double>(new double[] { 3, 4, 0, 1, 2, 2 }, 0, 3);
+            var tau = new Array1D<double>(2);
+            BO<double>.Geqrf(3, 2, a, tau, new Array1D<double>(2 * 64), 2 * 64, out int info);
+            Assert.Equal(0, info);
+            Assert.Equal(25.0, a[0, 0] * a[0, 0], 12);
+            Assert.Equal(11.0, a[0, 0] * a[0, 1], 12);
+            Assert.Equal(9.0, a[0, 1] * a[0, 1] + a[1, 1] * a[1, 1], 12);
+        }
     }
 }
