@@ -80,5 +80,21 @@ namespace Extreme.Tests
             Assert.Equal(11.0, a[0, 0] * a[0, 1], 12);
             Assert.Equal(9.0, a[0, 1] * a[0, 1] + a[1, 1] * a[1, 1], 12);
         }
+
+        [Fact]
+        public void GenericBandCholeskySolvesATridiagonalSystem()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // A = [4 2 0; 2 5 2; 0 2 5] in upper band storage (superdiagonal in row 0):
+            // U = [2 1 0; 0 2 1; 0 0 2], and A [1 1 1] = [6 9 7].
+            var ab = new Array2D<double>(new double[] { 0, 4, 2, 5, 2, 5 }, 0, 2);
+            BO<double>.Pbtrf(MatrixTriangle.Upper, 3, 1, ab, out int info);
+            Assert.Equal(0, info);
+            Assert.Equal(2.0, ab[1, 2], 14);
+            Assert.Equal(1.0, ab[0, 2], 14);
+            var b = new Array2D<double>(new double[] { 6, 9, 7 }, 0, 3);
+            BO<double>.Pbtrs(MatrixTriangle.Upper, 3, 1, 1, ab, b, out info);
+            for (int i = 0; i < 3; i++) Assert.Equal(1.0, b[i, 0], 12);
+        }
     }
 }
