@@ -96,5 +96,21 @@ namespace Extreme.Tests
             BO<double>.Pbtrs(MatrixTriangle.Upper, 3, 1, 1, ab, b, out info);
             for (int i = 0; i < 3; i++) Assert.Equal(1.0, b[i, 0], 12);
         }
+
+        [Fact]
+        public void GenericBandLUSolvesWithARowInterchange()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // A = [1 2 0; 3 4 5; 0 6 7], kl = ku = 1, A(i,j) in row 2+i-j of the band storage
+            // (one extra row for the fill-in); A [1 1 1] = [3 12 13]. Column 0 pivots on row 2.
+            var ab = new Array2D<double>(new double[] { 0, 0, 1, 3, 0, 2, 4, 6, 0, 5, 7, 0 }, 0, 4);
+            var ipiv = new Array1D<int>(3);
+            BO<double>.Gbtrf(3, 3, 1, 1, ab, ipiv, out int info);
+            Assert.Equal(0, info);
+            Assert.Equal(2, ipiv[0]);
+            var b = new Array2D<double>(new double[] { 3, 12, 13 }, 0, 3);
+            BO<double>.AB(TransposeOperation.None, 3, 1, 1, 1, ab, ipiv, b, out info);
+            for (int i = 0; i < 3; i++) Assert.Equal(1.0, b[i, 0], 12);
+        }
     }
 }
