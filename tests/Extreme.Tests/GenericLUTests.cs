@@ -112,5 +112,19 @@ namespace Extreme.Tests
             BO<double>.AB(TransposeOperation.None, 3, 1, 1, 1, ab, ipiv, b, out info);
             for (int i = 0; i < 3; i++) Assert.Equal(1.0, b[i, 0], 12);
         }
+
+        [Fact]
+        public void GenericCholeskyInverse()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // inv([4 2; 2 3]) = [3 -2; -2 4] / 8, in the lower triangle.
+            var a = new Array2D<double>(new double[] { 4, 2, 2, 3 }, 0, 2);
+            BO<double>.Potrf(MatrixTriangle.Lower, 2, a, out int info);
+            BO<double>.Potri(MatrixTriangle.Lower, 2, a, out info);
+            Assert.Equal(0, info);
+            Assert.Equal(0.375, a[0, 0], 14);
+            Assert.Equal(-0.25, a[1, 0], 14);
+            Assert.Equal(0.5, a[1, 1], 14);
+        }
     }
 }
