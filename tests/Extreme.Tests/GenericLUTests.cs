@@ -126,5 +126,20 @@ namespace Extreme.Tests
             Assert.Equal(-0.25, a[1, 0], 14);
             Assert.Equal(0.5, a[1, 1], 14);
         }
+
+        [Fact]
+        public void GenericBandConditionEstimateIsTheExactOneNormCondition()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // A = [1 2 0; 3 4 5; 0 6 7] as in the band LU test: |A|_1 = 12, |inv(A)|_1 = 41/44,
+            // so rcond = 11/123.
+            var ab = new Array2D<double>(new double[] { 0, 0, 1, 3, 0, 2, 4, 6, 0, 5, 7, 0 }, 0, 4);
+            var ipiv = new Array1D<int>(3);
+            BO<double>.Gbtrf(3, 3, 1, 1, ab, ipiv, out int info);
+            BO<double>.Gbcon(MatrixNorm.OneNorm, 3, 1, 1, ab, ipiv, 12.0, out double rcond,
+                new Array1D<double>(9), new Array1D<int>(3), out info);
+            Assert.Equal(0, info);
+            Assert.Equal(11.0 / 123.0, rcond, 12);
+        }
     }
 }

@@ -1,0 +1,297 @@
+using System;
+using Extreme.Collections;
+using Extreme.Mathematics;
+using Extreme.Mathematics.Generic;
+
+namespace Extreme
+{
+    /// <summary>
+    /// The real 1-norm estimator DLACN2 and the band LU condition estimate that GenericLapack
+    /// calls as BO&lt;T&gt;.Gbcon (DGBCON), in the form of the double ones (RQ.RealAuxiliary, RQ.17).
+    /// </summary>
+    internal partial class BO<A>
+    {
+        /// <summary>
+        /// DLACN2: estimates the 1-norm of a square matrix by reverse communication. The caller
+        /// starts with kase = 0 and, while kase is returned non-zero, overwrites x with A * x
+        /// (kase 1) or A' * x (kase 2) and calls again; est then holds the estimate and v the
+        /// vector with est = norm(A * v) / norm(v). isave holds the state between calls.
+        /// </summary>
+        public static void O(int n, Array1D<A> v, Array1D<A> x, Array1D<int> isgn, ref A est, ref int kase, Array1D<int> isave)
+        {
+            const int itmax = 5;
+            var blas = CoreImplementations<A>.Blas;
+            A one = Operations<A>.One;
+            if (kase == 0)
+            {
+                for (int i = 0; i < n; i++)
+                    x[i] = Operations<A>.Divide(one, Operations<A>.FromInt32(n));
+                kase = 1;
+                isave[0] = 1;
+                return;
+            }
+            bool unitVector = false;
+            switch (isave[0])
+            {
+                case 1:
+                    if (n == 1)
+                    {
+                        v[0] = x[0];
+                        est = Operations<A>.Abs(v[0]);
+                        kase = 0;
+                        return;
+                    }
+                    est = blas.OneNorm(n, x);
+                    for (int i = 0; i < n; i++)
+                    {
+                        x[i] = Operations<A>.GreaterThanOrEqual(x[i], Operations<A>.Zero) ? one : Operations<A>.MinusOne;
+                        isgn[i] = Operations<A>.ToInt32(x[i]);
+                    }
+                    kase = 2;
+                    isave[0] = 2;
+                    return;
+                case 2:
+                    isave[1] = blas.AbsoluteMaxIndex(n, x) + 1;
+                    isave[2] = 2;
+                    unitVector = true;
+                    break;
+                case 3:
+                    {
+                        blas.Copy(n, x, v);
+                        A estold = est;
+                        est = blas.OneNorm(n, v);
+                        bool repeated = true;
+                        for (int i = 0; i < n; i++)
+                            if ((Operations<A>.GreaterThanOrEqual(x[i], Operations<A>.Zero) ? 1 : -1) != isgn[i])
+                            {
+                                repeated = false;
+                                break;
+                            }
+                        if (repeated || Operations<A>.LessThanOrEqual(est, estold))
+                            break;
+                        for (int i = 0; i < n; i++)
+                        {
+                            x[i] = Operations<A>.GreaterThanOrEqual(x[i], Operations<A>.Zero) ? one : Operations<A>.MinusOne;
+                            isgn[i] = Operations<A>.ToInt32(x[i]);
+                        }
+                        kase = 2;
+                        isave[0] = 4;
+                        return;
+                    }
+                case 4:
+                    {
+                        int jlast = isave[1];
+                        isave[1] = blas.AbsoluteMaxIndex(n, x) + 1;
+                        if (Operations<A>.NotEqualTo(x[jlast - 1], Operations<A>.Abs(x[isave[1] - 1])) && isave[2] < itmax)
+                        {
+                            isave[2]++;
+                            unitVector = true;
+                        }
+                        break;
+                    }
+                case 5:
+                    {
+                        A temp = Operations<A>.Divide(Operations<A>.Multiply(Operations<A>.FromInt32(2), blas.OneNorm(n, x)), Operations<A>.FromInt32(3 * n));
+                        if (Operations<A>.GreaterThan(temp, est))
+                        {
+                            blas.Copy(n, x, v);
+                            est = temp;
+                        }
+                        kase = 0;
+                        return;
+                    }
+            }
+            if (unitVector)
+            {
+                for (int i = 0; i < n; i++)
+                    x[i] = Operations<A>.Zero;
+                x[isave[1] - 1] = one;
+                kase = 1;
+                isave[0] = 3;
+                return;
+            }
+            // Iteration complete: the final stage uses the alternating-sign vector.
+            A altsgn = one;
+            for (int i = 0; i < n; i++)
+            {
+                x[i] = Operations<A>.Multiply(altsgn, Operations<A>.Add(one, Operations<A>.Divide(Operations<A>.FromInt32(i), Operations<A>.FromInt32(n - 1))));
+                altsgn = Operations<A>.Negate(altsgn);
+            }
+            kase = 1;
+            isave[0] = 5;
+        }
+
+        /// <summary>
+        /// DGBCON: estimates the reciprocal condition number of a band matrix in the 1-norm or the
+        /// infinity-norm from the factors of Gbtrf and the norm anorm of the matrix.
+        /// </summary>
+        public static void Gbcon(MatrixNorm norm, int n, int kl, int ku, Array2D<A> a, Array1D<int> ipiv, A anorm, out A rcond, 
+            Array1D<A> work, Array1D<int> iwork, out int innerInfo)
+		{
+			// rcond is assigned first because it is an out parameter, and every early return,
+			// including the error path, must leave it defined. A returned 0 means either a
+			// singular matrix or an estimate that was abandoned.
+			rcond = Operations<A>.Zero;
+			innerInfo = 0;
+
+			// Get references to the required utility classes.
+			var la = CoreImplementations<A>.Blas;
+
+			// Variable delcarations.
+			int i;
+			int j;
+			int kase;
+			int kase1;
+			int ldab;
+			int kd;
+			bool lnoti;
+			bool lnorm;
+			MatrixNorm normin;
+			int isamax;
+			int lm;
+			A ainvnm;
+			A scale;
+			A smlnum;
+			A t;
+			Array1D<int> isave = new Array1D<int>(3);
+
+			// Test the input parameters.
+
+			ldab = a.LeadingDimension;
+			innerInfo = 0;
+			lnorm = norm == MatrixNorm.OneNorm;
+			if (!lnorm && norm != MatrixNorm.InfinityNorm)
+				innerInfo = -1;
+			else if (n < 0)
+				innerInfo = -2;
+			else if (kl < 0)
+				innerInfo = -3;
+			else if (ku < 0)
+				innerInfo = -4;
+			else if (ldab < 2 * kl + ku + 1)
+				innerInfo = -6;
+			else if (Operations<A>.LessThan(anorm, Operations<A>.Zero))
+				innerInfo = -8;
+
+			if (innerInfo != 0)
+			{
+				la.OptimalWorkspaceSize("DGBCON", -innerInfo);
+				return;
+			}
+
+			// Quick return if possible
+			rcond = Operations<A>.Zero;
+			if (n == 0)
+			{
+				rcond = Operations<A>.One;
+				return;
+			}
+			else if (Operations<A>.IsZero(anorm))
+				return;
+
+			// smlnum is the safe minimum. It is used below to detect when rescaling the iterate by
+			// 1/scale would overflow.
+			smlnum = BO<A>.DLAMCH('S');
+
+			// Estimate the norm of inv(A).
+			ainvnm = Operations<A>.Zero;
+			normin = MatrixNorm.OneNorm;
+			if (lnorm)
+			{
+				// kase1 selects which of the estimator's two requests counts as a plain solve with
+				// A. For the 1-norm that is kase 1, and for the infinity norm the roles of A and
+				// A' swap, so kase1 is 2.
+				kase1 = 1;
+			}
+			else
+			{
+				kase1 = 2;
+			}
+
+			// kd is the 0-based row of the diagonal in the band storage. Row kd+1 downwards holds
+			// the kl multipliers of L for that column.
+			kd = kl + ku + 1;
+			lnoti = kl > 0;
+			kase = 0;
+			do
+			{
+				// This is reverse communication. Each call returns kase as 1 or 2 to request a
+				// product of work with inv(A) or inv(A'), or as 0 when ainvnm holds the final
+				// estimate. isave carries the estimator's state between calls and must not be
+				// touched in between.
+				O(n, work.From(n), work, iwork, ref ainvnm, ref kase, isave);
+				if (kase == 0)
+					break;
+
+				if (kase == kase1)
+				{
+					// Multiply by inv(L).
+					if (lnoti)
+					{
+						for ( j = 0; j < n - 1; j++)
+						{
+							// The last column has no multipliers, and near the bottom the number
+							// of multipliers is limited by the rows left. For example, with n = 5
+							// and kl = 2, column j = 3 has only 1.
+							lm = Math.Min(kl, n - j - 1);
+							// The row interchange for step j is applied before its multipliers, in
+							// the same order used when L was formed.
+							i = ipiv[j] - 1;
+							t = work[i];
+							if (i != j)
+							{
+								work[i] = work[j];
+								work[j] = t;
+							}
+							la.MultiplyAndAddInPlace(lm, Operations<A>.Negate(t), a.ColumnFrom(kd, j), work.From(j + 1));
+						}
+					}
+
+					// Multiply by inv(U).
+					O(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, kl + ku, a, work, out scale, work.From(2 * n), out innerInfo);
+				}
+				else
+				{
+					// Multiply by inv(U').
+					O(MatrixTriangle.Upper, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, kl + ku, a, work, out scale, work.From(2 * n), out innerInfo);
+
+					// Multiply by inv(L').
+					if (lnoti)
+					{
+						// The transposed solve runs the steps in reverse, and each step applies
+						// the interchange after its update.
+						for (j = n - 2; j >= 0; j--)
+						{
+							lm = Math.Min(kl, n - j - 1);
+							work[j] = Operations<A>.Subtract(work[j], la.DotProduct(lm, a.ColumnFrom(kd, j), work.From(j + 1)));
+							i = ipiv[j] - 1;
+							if (i != j)
+							{
+								t = work[i];
+								work[i] = work[j];
+								work[j] = t;
+							}
+						}
+					}
+				}
+
+				// Divide X by 1 / scale if doing so will not cause overflow.
+				normin = MatrixNorm.OneNorm;
+				if (Operations<A>.NotEqualTo(scale, Operations<A>.One))
+				{
+					isamax = la.AbsoluteMaxIndex(n, work);
+					// If dividing by scale would overflow, or scale is zero, the routine gives up
+					// and leaves rcond at 0, treating the matrix as numerically singular.
+					if (Operations<A>.LessThan(scale, Operations<A>.Multiply(Operations<A>.Abs(work[isamax]), smlnum)) || Operations<A>.IsZero(scale))
+						return;
+					O(n, scale, work);
+				}
+
+			} while (true);
+
+			// Compute the estimate of the reciprocal condition number.
+			if (Operations<A>.NotEqualTo(ainvnm, Operations<A>.Zero))
+				rcond = Operations<A>.Divide(Operations<A>.Divide(Operations<A>.One, ainvnm), anorm);
+		}
+    }
+}
