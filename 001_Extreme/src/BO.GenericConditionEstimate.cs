@@ -6,8 +6,9 @@ using Extreme.Mathematics.Generic;
 namespace Extreme
 {
     /// <summary>
-    /// The real 1-norm estimator DLACN2 and the band LU condition estimate that GenericLapack
-    /// calls as BO&lt;T&gt;.Gbcon (DGBCON), in the form of the double ones (RQ.RealAuxiliary, RQ.17).
+    /// The real 1-norm estimator DLACN2 and the band condition estimates that GenericLapack calls
+    /// as BO&lt;T&gt;.Gbcon and Pbcon (DGBCON, DPBCON), in the form of the double ones
+    /// (RQ.RealAuxiliary, RQ.17, RQ.TriangularCholesky).
     /// </summary>
     internal partial class BO<A>
     {
@@ -293,5 +294,62 @@ namespace Extreme
 			if (Operations<A>.NotEqualTo(ainvnm, Operations<A>.Zero))
 				rcond = Operations<A>.Divide(Operations<A>.Divide(Operations<A>.One, ainvnm), anorm);
 		}
+
+        /// <summary>
+        /// DPBCON: DPOCON for a band matrix with kd super- or subdiagonals, from the factor that
+        /// DPBTRF computed.
+        /// </summary>
+        public static void Pbcon(MatrixTriangle uplo, int n, int kd, Array2D<A> ab, A anorm,
+            out A rcond, Array1D<A> work, Array1D<int> iwork, out int info)
+        {
+            var ops = CoreImplementations<A>.Blas;
+            rcond = Operations<A>.Zero;
+            info = 0;
+            if (n < 0) info = -2;
+            else if (kd < 0) info = -3;
+            else if (ab.LeadingDimension < kd + 1) info = -5;
+            else if (Operations<A>.LessThan(anorm, Operations<A>.Zero)) info = -6;
+            if (info != 0)
+            {
+                ops.XERBLA("DPBCON", -info);
+                return;
+            }
+            if (n == 0)
+            {
+                rcond = Operations<A>.One;
+                return;
+            }
+            if (Operations<A>.IsZero(anorm)) return;
+            A smlnum = BO<A>.DLAMCH('S');
+            A ainvnm = Operations<A>.Zero;
+            A scalel, scaleu;
+            MatrixNorm normin = MatrixNorm.OneNorm;
+            int kase = 0;
+            Array1D<int> isave = new Array1D<int>(3);
+            while (true)
+            {
+                O(n, work.From(n), work, iwork, ref ainvnm, ref kase, isave);
+                if (kase == 0) break;
+                if (uplo == MatrixTriangle.Upper)
+                {
+                    O(MatrixTriangle.Upper, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, kd, ab, work, out scalel, work.From(2 * n), out info);
+                    O(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, kd, ab, work, out scaleu, work.From(2 * n), out info);
+                }
+                else
+                {
+                    O(MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, normin, n, kd, ab, work, out scalel, work.From(2 * n), out info);
+                    O(MatrixTriangle.Lower, TransposeOperation.Transpose, MatrixDiagonal.NonUnitDiagonal, normin, n, kd, ab, work, out scaleu, work.From(2 * n), out info);
+                }
+                A scale = Operations<A>.Multiply(scalel, scaleu);
+                if (Operations<A>.NotEqualTo(scale, Operations<A>.One))
+                {
+                    int ix = ops.AbsoluteMaxIndex(n, work);
+                    if (Operations<A>.LessThan(scale, Operations<A>.Multiply(Operations<A>.Abs(work[ix]), smlnum)) || Operations<A>.IsZero(scale)) return;
+                    O(n, scale, work);
+                }
+            }
+            if (Operations<A>.NotEqualTo(ainvnm, Operations<A>.Zero))
+                rcond = Operations<A>.Divide(Operations<A>.Divide(Operations<A>.One, ainvnm), anorm);
+        }
     }
 }

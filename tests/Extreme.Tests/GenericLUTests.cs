@@ -141,5 +141,19 @@ namespace Extreme.Tests
             Assert.Equal(0, info);
             Assert.Equal(11.0 / 123.0, rcond, 12);
         }
+
+        [Fact]
+        public void GenericBandCholeskyConditionEstimate()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // A = [4 2 0; 2 5 2; 0 2 5] as in the band Cholesky test: |A|_1 = 9,
+            // |inv(A)|_1 = 19/32, so rcond = 32/171.
+            var ab = new Array2D<double>(new double[] { 0, 4, 2, 5, 2, 5 }, 0, 2);
+            BO<double>.Pbtrf(MatrixTriangle.Upper, 3, 1, ab, out int info);
+            BO<double>.Pbcon(MatrixTriangle.Upper, 3, 1, ab, 9.0, out double rcond,
+                new Array1D<double>(9), new Array1D<int>(3), out info);
+            Assert.Equal(0, info);
+            Assert.Equal(32.0 / 171.0, rcond, 12);
+        }
     }
 }
