@@ -236,5 +236,66 @@ namespace Extreme
                 }
             } while (!done);
         }
+
+        /// <summary>
+        /// DRSCL: multiplies the first n entries of x by 1/a without overflow or underflow in
+        /// forming the reciprocal.
+        /// </summary>
+        public static void O(int n, double a, ArraySlice<double> x)
+        {
+            if (n <= 0) return;
+            double smlnum = DLAMCH('S');
+            double bignum = 1.0 / smlnum;
+            Ignore(ref smlnum, ref bignum);
+            double cden = a;
+            double cnum = 1.0;
+            bool done;
+            do
+            {
+                double cden1 = cden * smlnum;
+                double cnum1 = cnum / bignum;
+                double mul;
+                if (Math.Abs(cden1) > Math.Abs(cnum) && cnum != 0.0)
+                {
+                    mul = smlnum;
+                    done = false;
+                    cden = cden1;
+                }
+                else if (Math.Abs(cnum1) > Math.Abs(cden))
+                {
+                    mul = bignum;
+                    done = false;
+                    cnum = cnum1;
+                }
+                else
+                {
+                    mul = cnum / cden;
+                    done = true;
+                }
+                Mathematics.CoreImplementations.LinearAlgebra.MultiplyInPlace(n, mul, x);
+            } while (!done);
+        }
+
+        /// <summary>
+        /// DLASCL: multiplies the m by n matrix a (stored as type says, see ScaledRows) by
+        /// cto / cfrom, in steps that neither overflow nor underflow.
+        /// </summary>
+        public static void O(char type, int kl, int ku, double cfrom, double cto, int m, int n, Array2D<double> a, out int info)
+        {
+            type = char.ToUpperInvariant(type);
+            info = CheckScaleArguments(type, cfrom, cto);
+            if (info != 0 || n == 0 || m == 0) return;
+            bool done;
+            do
+            {
+                double mul = ScaleStep(ref cfrom, ref cto, out done);
+                for (int j = 0; j < n; j++)
+                {
+                    ScaledRows(type, kl, ku, m, n, j, out int first, out int last);
+                    for (int i = first; i <= last; i++)
+                        a[i, j] *= mul;
+                }
+            } while (!done);
+        }
     }
 }
