@@ -155,5 +155,23 @@ namespace Extreme.Tests
             Assert.Equal(0, info);
             Assert.Equal(32.0 / 171.0, rcond, 12);
         }
+
+        [Fact]
+        public void GenericPivotedQRTakesTheLargestColumnFirst()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // A = [1 0; 0 3; 0 4] (by columns): column 2 has the larger norm (5) and comes
+            // first; (AP)'(AP) = [25 0; 0 1] = R'R.
+            var a = new Array2D<double>(new double[] { 1, 0, 0, 0, 3, 4 }, 0, 3);
+            var jpvt = new Array1D<int>(2);
+            var tau = new Array1D<double>(2);
+            BO<double>.Geqp3(3, 2, a, jpvt, tau, new Array1D<double>(200), 200, out int info);
+            Assert.Equal(0, info);
+            Assert.Equal(2, jpvt[0]);
+            Assert.Equal(1, jpvt[1]);
+            Assert.Equal(5.0, System.Math.Abs(a[0, 0]), 12);
+            Assert.Equal(0.0, a[0, 1], 12);
+            Assert.Equal(1.0, System.Math.Abs(a[1, 1]), 12);
+        }
     }
 }
