@@ -151,6 +151,12 @@ namespace Extreme.Statistics
             }
         }
 
+        /// <summary>Gets the observations: the rows across the variables of the collection.</summary>
+        public ObservationCollection Observations
+        {
+            get { return new ObservationCollection(this); }
+        }
+
         /// <summary>Gets or sets the filter the variables of the collection share.</summary>
         public Filter Filter
         {
@@ -197,4 +203,48 @@ namespace Extreme.Statistics
             get { return sortOrder; }
         }
     }
+
+    /// <summary>
+    /// The observations of a <see cref="VariableCollection"/>: one for each position of its
+    /// variables.
+    /// </summary>
+    public class ObservationCollection
+    {
+        private readonly VariableCollection variables;
+
+        internal ObservationCollection(VariableCollection variables)
+        {
+            this.variables = variables;
+        }
+
+        /// <summary>Gets the number of observations: the length of the variables (0 without any).</summary>
+        public int Count
+        {
+            get { return variables.Count == 0 ? 0 : variables[0].Length; }
+        }
+    }
+
+    /// <summary>
+    /// One observation of a <see cref="VariableCollection"/>: the values of its variables at one
+    /// position, read and written by variable name.
+    /// </summary>
+    public class Observation
+    {
+        private readonly VariableCollection variables;
+        private readonly int index;
+
+        internal Observation(VariableCollection variables, int index)
+        {
+            this.variables = variables;
+            this.index = index;
+        }
+
+        /// <summary>Gets or sets the value of the named variable in this observation.</summary>
+        public object this[string name]
+        {
+            get { return variables[name].GetValue(index); }
+            set { variables[name].SetValue(value, index); }
+        }
+    }
 }
+
