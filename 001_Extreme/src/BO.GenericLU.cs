@@ -6,8 +6,9 @@ using Extreme.Mathematics.Generic;
 namespace Extreme
 {
     /// <summary>
-    /// The real LU routines that GenericLapack calls as BO&lt;T&gt;.Getrf, Getrs and Getri (DGETF2,
-    /// DGETRF, DGETRS, DGETRI), in the form of RQ's double ones. Pivots are 1-based.
+    /// The LU routines that GenericLapack calls as BO&lt;T&gt;.Getrf, Getrs and Getri (DGETF2,
+    /// DGETRF, DGETRS, DGETRI; complex: ZGETF2, ZGETRF, ZGETRS), in the form of RQ's double ones.
+    /// Pivots are 1-based.
     /// </summary>
     internal partial class BO<A>
     {
@@ -197,6 +198,120 @@ namespace Extreme
                 if (jp != j) blas.Swap(n, a.Column(j), a.Column(jp));
             }
             work[0] = Operations<A>.FromInt32(iws);
+        }
+
+        /// <summary>
+        /// ZGETF2: the complex A = P*L*U by partial pivoting, one column at a time.
+        /// </summary>
+        public static void Getf2(int m, int n, Array2D<Complex<A>> a, Array1D<int> ipiv, out int info)
+        {
+            var blas = CoreImplementations<A>.Blas;
+            info = 0;
+            if (m < 0) info = -1;
+            else if (n < 0) info = -2;
+            else if (a.LeadingDimension < Math.Max(1, m)) info = -4;
+            if (info != 0)
+            {
+                blas.XERBLA("ZGETF2", -info);
+                return;
+            }
+            if (m == 0 || n == 0) return;
+            A sfmin = BO<A>.DLAMCH('S');
+            for (int j = 0; j < Math.Min(m, n); j++)
+            {
+                int jp = j + blas.AbsoluteMaxIndex(m - j, a.ColumnFrom(j, j));
+                ipiv[j] = jp + 1;
+                if (a[jp, j] != Complex<A>.Zero)
+                {
+                    if (jp != j) blas.Swap(n, a.Row(j), a.Row(jp));
+                    if (j < m - 1)
+                    {
+                        if (Operations<A>.GreaterThanOrEqual(Complex<A>.Abs(a[j, j]), sfmin))
+                            blas.MultiplyInPlace(m - j - 1, Complex<A>.One / a[j, j], a.ColumnFrom(j + 1, j));
+                        else
+                            for (int i = j + 1; i < m; i++) a[i, j] = a[i, j] / a[j, j];
+                    }
+                }
+                else if (info == 0)
+                    info = j + 1;
+                if (j < Math.Min(m, n) - 1)
+                    blas.RankUpdate(m - j - 1, n - j - 1, -Complex<A>.One, a.ColumnFrom(j + 1, j), a.RowFrom(j, j + 1), a.From(j + 1, j + 1));
+            }
+        }
+
+        /// <summary>
+        /// ZGETRF: the complex A = P*L*U, in blocks of the size ILAENV gives for ZGETRF.
+        /// </summary>
+        public static void Getrf(int m, int n, Array2D<Complex<A>> a, Array1D<int> ipiv, out int info)
+        {
+            var blas = CoreImplementations<A>.Blas;
+            info = 0;
+            if (m < 0) info = -1;
+            else if (n < 0) info = -2;
+            else if (a.LeadingDimension < Math.Max(1, m)) info = -4;
+            if (info != 0)
+            {
+                blas.XERBLA("ZGETRF", -info);
+                return;
+            }
+            if (m == 0 || n == 0) return;
+            int nb = BO<A>.Z(1, "ZGETRF", " ", m, n, -1, -1);
+            int mn = Math.Min(m, n);
+            if (nb <= 1 || nb >= mn)
+            {
+                Getf2(m, n, a, ipiv, out info);
+                return;
+            }
+            for (int j = 0; j < mn; j += nb)
+            {
+                int jb = Math.Min(mn - j, nb);
+                int iinfo;
+                Getf2(m - j, jb, a.From(j, j), ipiv.From(j), out iinfo);
+                if (info == 0 && iinfo > 0) info = iinfo + j;
+                for (int i = j; i < Math.Min(m, j + jb); i++) ipiv[i] = j + ipiv[i];
+                BO<A>.O(j, a, j + 1, j + jb, ipiv, 1);
+                if (j + jb < n)
+                {
+                    BO<A>.O(n - j - jb, a.From(0, j + jb), j + 1, j + jb, ipiv, 1);
+                    blas.TriangularSolveInPlace(MatrixOperationSide.Left, MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.UnitDiagonal, jb, n - j - jb, Complex<A>.One, a.From(j, j), a.From(j, j + jb));
+                    if (j + jb < m)
+                        blas.MultiplyAndAddInPlace(TransposeOperation.None, TransposeOperation.None, m - j - jb, n - j - jb, jb, -Complex<A>.One, a.From(j + jb, j), a.From(j, j + jb), Complex<A>.One, a.From(j + jb, j + jb));
+                }
+            }
+        }
+
+        /// <summary>
+        /// ZGETRS: solves A*X = B, A.'*X = B or A^H*X = B in place in b with the factors from
+        /// Getrf.
+        /// </summary>
+        public static void Getrs(TransposeOperation trans, int n, int nrhs, Array2D<Complex<A>> a, Array1D<int> ipiv, Array2D<Complex<A>> b, out int info)
+        {
+            var blas = CoreImplementations<A>.Blas;
+            bool notran = trans == TransposeOperation.None;
+            info = 0;
+            if (!notran && trans != TransposeOperation.Transpose && trans != TransposeOperation.ConjugateTranspose) info = -1;
+            else if (n < 0) info = -2;
+            else if (nrhs < 0) info = -3;
+            else if (a.LeadingDimension < Math.Max(1, n)) info = -5;
+            else if (b.LeadingDimension < Math.Max(1, n)) info = -8;
+            if (info != 0)
+            {
+                blas.XERBLA("ZGETRS", -info);
+                return;
+            }
+            if (n == 0 || nrhs == 0) return;
+            if (notran)
+            {
+                BO<A>.O(nrhs, b, 1, n, ipiv, 1);
+                blas.TriangularSolveInPlace(MatrixOperationSide.Left, MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.UnitDiagonal, n, nrhs, Complex<A>.One, a, b);
+                blas.TriangularSolveInPlace(MatrixOperationSide.Left, MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, n, nrhs, Complex<A>.One, a, b);
+            }
+            else
+            {
+                blas.TriangularSolveInPlace(MatrixOperationSide.Left, MatrixTriangle.Upper, trans, MatrixDiagonal.NonUnitDiagonal, n, nrhs, Complex<A>.One, a, b);
+                blas.TriangularSolveInPlace(MatrixOperationSide.Left, MatrixTriangle.Lower, trans, MatrixDiagonal.UnitDiagonal, n, nrhs, Complex<A>.One, a, b);
+                BO<A>.O(nrhs, b, 1, n, ipiv, -1);
+            }
         }
     }
 }

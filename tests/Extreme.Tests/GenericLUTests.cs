@@ -173,5 +173,25 @@ namespace Extreme.Tests
             Assert.Equal(0.0, a[0, 1], 12);
             Assert.Equal(1.0, System.Math.Abs(a[1, 1]), 12);
         }
+
+        [Fact]
+        public void GenericComplexLUSolvesWithARowInterchange()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // A = [1 i; 2 1] (by columns), A [1 1] = [1+i 3]; column 0 pivots on row 2.
+            var one = new Complex<double>(1.0, 0.0);
+            var a = new Array2D<Complex<double>>(new[] { one, new Complex<double>(2.0, 0.0), new Complex<double>(0.0, 1.0), one }, 0, 2);
+            var ipiv = new Array1D<int>(2);
+            BO<double>.Getrf(2, 2, a, ipiv, out int info);
+            Assert.Equal(0, info);
+            Assert.Equal(2, ipiv[0]);
+            var b = new Array2D<Complex<double>>(new[] { new Complex<double>(1.0, 1.0), new Complex<double>(3.0, 0.0) }, 0, 2);
+            BO<double>.Getrs(TransposeOperation.None, 2, 1, a, ipiv, b, out info);
+            for (int i = 0; i < 2; i++)
+            {
+                Assert.Equal(1.0, b[i, 0].Re, 12);
+                Assert.Equal(0.0, b[i, 0].Im, 12);
+            }
+        }
     }
 }
