@@ -193,5 +193,31 @@ namespace Extreme.Tests
                 Assert.Equal(0.0, b[i, 0].Im, 12);
             }
         }
+
+        [Fact]
+        public void GenericComplexTriangularAndHermitianBandSolves()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            var i1 = new Complex<double>(0.0, 1.0);
+            var one = new Complex<double>(1.0, 0.0);
+            var two = new Complex<double>(2.0, 0.0);
+            // U = [2 i; 0 1]: U [1 1] = [2+i 1].
+            var u = new Array2D<Complex<double>>(new[] { two, Complex<double>.Zero, i1, one }, 0, 2);
+            var b = new Array2D<Complex<double>>(new[] { new Complex<double>(2.0, 1.0), one }, 0, 2);
+            BO<double>.Trtrs(MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, 2, 1, u, b, out int info);
+            Assert.Equal(0, info);
+            Assert.Equal(1.0, b[0, 0].Re, 12);
+            Assert.Equal(0.0, b[0, 0].Im, 12);
+            // The same U as a band Cholesky factor (kd = 1): A = U^H U = [4 2i; -2i 2],
+            // A [1 1] = [4+2i 2-2i].
+            var ab = new Array2D<Complex<double>>(new[] { Complex<double>.Zero, two, i1, one }, 0, 2);
+            var c = new Array2D<Complex<double>>(new[] { new Complex<double>(4.0, 2.0), new Complex<double>(2.0, -2.0) }, 0, 2);
+            BO<double>.Pbtrs(MatrixTriangle.Upper, 2, 1, 1, ab, c, out info);
+            for (int i = 0; i < 2; i++)
+            {
+                Assert.Equal(1.0, c[i, 0].Re, 12);
+                Assert.Equal(0.0, c[i, 0].Im, 12);
+            }
+        }
     }
 }
