@@ -7,312 +7,6 @@ namespace Extreme
     internal partial class RQ
     {
         /// <summary>
-        /// DLASSQ: updates scale and sumsq with x(0..n-1) so that scale^2 * sumsq becomes the sum
-        /// of their squares plus scale^2 * sumsq.
-        /// </summary>
-        public static void V(int n, ArraySlice<double> x, ref double scale, ref double sumsq)
-        {
-            for (int i = 0; i < n; i++)
-            {
-                double absxi = Math.Abs(x[i]);
-                if (absxi > 0.0 || double.IsNaN(absxi))
-                {
-                    if (scale < absxi)
-                    {
-                        sumsq = 1.0 + sumsq * (scale / absxi) * (scale / absxi);
-                        scale = absxi;
-                    }
-                    else
-                    {
-                        sumsq += (absxi / scale) * (absxi / scale);
-                    }
-                }
-            }
-        }
-
-        /// <summary>
-        /// DLASET: sets the off-diagonal elements of the uplo part of the m by n matrix a to alpha
-        /// and its diagonal to beta (the whole matrix when uplo is neither Upper nor Lower).
-        /// </summary>
-        public static void O(MatrixTriangle uplo, int m, int n, double alpha, double beta, Array2D<double> a)
-        {
-            for (int j = 0; j < n; j++)
-            {
-                int first = uplo == MatrixTriangle.Lower ? j + 1 : 0;
-                int last = uplo == MatrixTriangle.Upper ? Math.Min(j, m) - 1 : m - 1;
-                for (int i = first; i <= last; i++)
-                    if (i != j) a[i, j] = alpha;
-            }
-            for (int i = 0; i < Math.Min(m, n); i++)
-                a[i, i] = beta;
-        }
-
-        /// <summary>
-        /// DLANGE: the max-abs, one, infinity or Frobenius norm of the m by n matrix a.
-        /// work (m entries) is used for the infinity norm only.
-        /// </summary>
-        public static double O(MatrixNorm norm, int m, int n, Array2D<double> a, Array1D<double> work)
-        {
-            double value = 0.0;
-            if (Math.Min(m, n) == 0) return value;
-            if (norm == MatrixNorm.Maximum)
-            {
-                for (int j = 0; j < n; j++)
-                    for (int i = 0; i < m; i++)
-                        value = MaxOrNaN(value, Math.Abs(a[i, j]));
-            }
-            else if (norm == MatrixNorm.OneNorm)
-            {
-                for (int j = 0; j < n; j++)
-                {
-                    double sum = 0.0;
-                    for (int i = 0; i < m; i++)
-                        sum += Math.Abs(a[i, j]);
-                    value = MaxOrNaN(value, sum);
-                }
-            }
-            else if (norm == MatrixNorm.InfinityNorm)
-            {
-                for (int i = 0; i < m; i++)
-                    work[i] = 0.0;
-                for (int j = 0; j < n; j++)
-                    for (int i = 0; i < m; i++)
-                        work[i] += Math.Abs(a[i, j]);
-                for (int i = 0; i < m; i++)
-                    value = MaxOrNaN(value, work[i]);
-            }
-            else
-            {
-                double scale = 0.0, sum = 1.0;
-                for (int j = 0; j < n; j++)
-                    V(m, a.Column(j), ref scale, ref sum);
-                value = scale * Math.Sqrt(sum);
-            }
-            return value;
-        }
-
-        /// <summary>
-        /// DLANTR: the max-abs, one, infinity or Frobenius norm of the m by n trapezoidal matrix
-        /// whose uplo part is stored in a; with a unit diagonal the stored diagonal is not read.
-        /// work (m entries) is used for the infinity norm only.
-        /// </summary>
-        public static double O(MatrixNorm norm, MatrixTriangle uplo, MatrixDiagonal diag, int m, int n, Array2D<double> a, Array1D<double> work)
-        {
-            double value = 0.0;
-            if (Math.Min(m, n) == 0) return value;
-            bool upper = uplo == MatrixTriangle.Upper;
-            bool unit = diag == MatrixDiagonal.UnitDiagonal;
-            if (norm == MatrixNorm.Maximum || norm == MatrixNorm.OneNorm)
-            {
-                if (norm == MatrixNorm.Maximum && unit) value = 1.0;
-                for (int j = 0; j < n; j++)
-                {
-                    double sum = unit ? 1.0 : 0.0;
-                    int first = upper ? 0 : (unit ? j + 1 : j);
-                    int last = upper ? Math.Min(m - 1, unit ? j - 1 : j) : m - 1;
-                    for (int i = first; i <= last; i++)
-                    {
-                        if (norm == MatrixNorm.Maximum)
-                            value = MaxOrNaN(value, Math.Abs(a[i, j]));
-                        else
-                            sum += Math.Abs(a[i, j]);
-                    }
-                    if (norm == MatrixNorm.OneNorm)
-                        value = MaxOrNaN(value, sum);
-                }
-            }
-            else if (norm == MatrixNorm.InfinityNorm)
-            {
-                for (int i = 0; i < m; i++)
-                    work[i] = unit && i < n ? 1.0 : 0.0;
-                for (int j = 0; j < n; j++)
-                {
-                    int first = upper ? 0 : (unit ? j + 1 : j);
-                    int last = upper ? Math.Min(m - 1, unit ? j - 1 : j) : m - 1;
-                    for (int i = first; i <= last; i++)
-                        work[i] += Math.Abs(a[i, j]);
-                }
-                for (int i = 0; i < m; i++)
-                    value = MaxOrNaN(value, work[i]);
-            }
-            else
-            {
-                double scale = unit ? 1.0 : 0.0;
-                double sum = unit ? Math.Min(m, n) : 1.0;
-                for (int j = 0; j < n; j++)
-                {
-                    if (upper)
-                        V(Math.Min(m, unit ? j : j + 1), a.Column(j), ref scale, ref sum);
-                    else if (unit)
-                        V(m - j - 1, a.ColumnFrom(Math.Min(m - 1, j + 1), j), ref scale, ref sum);
-                    else
-                        V(m - j, a.ColumnFrom(j, j), ref scale, ref sum);
-                }
-                value = scale * Math.Sqrt(sum);
-            }
-            return value;
-        }
-
-        /// <summary>
-        /// DLANSY: the max-abs, one (= infinity) or Frobenius norm of the symmetric matrix whose
-        /// uplo triangle is stored in a. work (n entries) is used for the one and infinity norms.
-        /// </summary>
-        public static double O(MatrixNorm norm, MatrixTriangle uplo, int n, Array2D<double> a, Array1D<double> work)
-        {
-            double value = 0.0;
-            if (n == 0) return value;
-            bool upper = uplo == MatrixTriangle.Upper;
-            if (norm == MatrixNorm.Maximum)
-            {
-                for (int j = 0; j < n; j++)
-                {
-                    int first = upper ? 0 : j;
-                    int last = upper ? j : n - 1;
-                    for (int i = first; i <= last; i++)
-                        value = MaxOrNaN(value, Math.Abs(a[i, j]));
-                }
-            }
-            else if (norm == MatrixNorm.OneNorm || norm == MatrixNorm.InfinityNorm)
-            {
-                for (int i = 0; i < n; i++)
-                    work[i] = 0.0;
-                for (int j = 0; j < n; j++)
-                {
-                    int first = upper ? 0 : j + 1;
-                    int last = upper ? j - 1 : n - 1;
-                    double sum = work[j] + Math.Abs(a[j, j]);
-                    for (int i = first; i <= last; i++)
-                    {
-                        double absa = Math.Abs(a[i, j]);
-                        sum += absa;
-                        work[i] += absa;
-                    }
-                    work[j] = sum;
-                }
-                for (int i = 0; i < n; i++)
-                    value = MaxOrNaN(value, work[i]);
-            }
-            else
-            {
-                double scale = 0.0, sum = 1.0;
-                for (int j = 0; j < n; j++)
-                {
-                    if (upper && j > 0)
-                        V(j, a.Column(j), ref scale, ref sum);
-                    else if (!upper && j < n - 1)
-                        V(n - j - 1, a.ColumnFrom(j + 1, j), ref scale, ref sum);
-                }
-                sum *= 2.0;
-                for (int j = 0; j < n; j++)
-                    V(1, a.ColumnFrom(j, j), ref scale, ref sum);
-                value = scale * Math.Sqrt(sum);
-            }
-            return value;
-        }
-        /// <summary>
-        /// DLAMCH: machine parameters of IEEE double with rounding: 'E' relative machine
-        /// precision (half the spacing at 1), 'S' safe minimum (the smallest normal number, so
-        /// that its reciprocal does not overflow), 'B' base, 'P' eps * base, 'N' mantissa digits,
-        /// 'R' rounding, 'M' minimum exponent, 'U' underflow threshold, 'L' maximum exponent,
-        /// 'O' overflow threshold.
-        /// </summary>
-        internal static double DLAMCH(char cmach)
-        {
-            switch (char.ToUpperInvariant(cmach))
-            {
-                case 'B': return 2.0;
-                case 'E': return 1.1102230246251565E-16;
-                case 'P': return 2.220446049250313E-16;
-                case 'N': return 53.0;
-                case 'R': return 1.0;
-                case 'M': return -1021.0;
-                case 'U': return 2.225073858507201E-308;
-                case 'L': return 1024.0;
-                case 'O': return double.MaxValue;
-                case 'S': return 2.2250738585072014E-308;
-                default: return double.NaN;
-            }
-        }
-
-        /// <summary>
-        /// ILADLR: the number of rows up to and including the last row of the m by n matrix a
-        /// with a non-zero entry.
-        /// </summary>
-        public static int O(int m, int n, Array2D<double> a)
-        {
-            if (m == 0) return m;
-            if (a[m - 1, 0] != 0.0 || a[m - 1, n - 1] != 0.0) return m;
-            int result = 0;
-            for (int j = 0; j < n; j++)
-            {
-                int i = m;
-                while (i >= 1 && a[i - 1, j] == 0.0) i--;
-                result = Math.Max(result, i);
-            }
-            return result;
-        }
-
-        /// <summary>
-        /// ILADLC: the number of columns up to and including the last column of the m by n matrix
-        /// a with a non-zero entry.
-        /// </summary>
-        public static int V(int m, int n, Array2D<double> a)
-        {
-            if (n == 0) return n;
-            if (a[0, n - 1] != 0.0 || a[m - 1, n - 1] != 0.0) return n;
-            for (int j = n; j >= 1; j--)
-                for (int i = 0; i < m; i++)
-                    if (a[i, j - 1] != 0.0) return j;
-            return 0;
-        }
-        /// <summary>
-        /// DLABAD: would take the square roots of small and large on machines with a very wide
-        /// exponent range; for double it leaves both unchanged, as BO's does.
-        /// </summary>
-        internal static void Ignore(ref double small, ref double large)
-        {
-        }
-
-        /// <summary>
-        /// DRSCL: multiplies the first n entries of x by 1/a without overflow or underflow in
-        /// forming the reciprocal.
-        /// </summary>
-        public static void O(int n, double a, ArraySlice<double> x)
-        {
-            if (n <= 0) return;
-            double smlnum = DLAMCH('S');
-            double bignum = 1.0 / smlnum;
-            Ignore(ref smlnum, ref bignum);
-            double cden = a;
-            double cnum = 1.0;
-            bool done;
-            do
-            {
-                double cden1 = cden * smlnum;
-                double cnum1 = cnum / bignum;
-                double mul;
-                if (Math.Abs(cden1) > Math.Abs(cnum) && cnum != 0.0)
-                {
-                    mul = smlnum;
-                    done = false;
-                    cden = cden1;
-                }
-                else if (Math.Abs(cnum1) > Math.Abs(cden))
-                {
-                    mul = bignum;
-                    done = false;
-                    cnum = cnum1;
-                }
-                else
-                {
-                    mul = cnum / cden;
-                    done = true;
-                }
-                Mathematics.CoreImplementations.LinearAlgebra.MultiplyInPlace(n, mul, x);
-            } while (!done);
-        }
-
-        /// <summary>
         /// DLACN2: estimates the 1-norm of a square matrix by reverse communication. The caller
         /// starts with kase = 0 and, while kase is returned non-zero, overwrites x with A * x
         /// (kase 1) or A' * x (kase 2) and calls again; est then holds the estimate and v the
@@ -450,51 +144,6 @@ namespace Extreme
                 sum += Math.Abs(x[i]);
             return sum;
         }
-        /// <summary>
-        /// DLARTG: generates the plane rotation [cs sn; -sn cs] * [f; g] = [r; 0], with cs &gt;= 0
-        /// and r carrying the sign of f; scaled so that no intermediate square overflows.
-        /// </summary>
-        public static void V(double f, double g, out double cs, out double sn, out double r)
-        {
-            const double safmin = 2.2250738585072014E-308;
-            const double safmax = 1.0 / safmin;
-            double rtmin = Math.Sqrt(safmin);
-            double rtmax = Math.Sqrt(safmax / 2);
-            if (g == 0.0)
-            {
-                cs = 1.0;
-                sn = 0.0;
-                r = f;
-                return;
-            }
-            if (f == 0.0)
-            {
-                cs = 0.0;
-                sn = Math.Sign(g) < 0 ? -1.0 : 1.0;
-                r = Math.Abs(g);
-                return;
-            }
-            double f1 = Math.Abs(f);
-            double g1 = Math.Abs(g);
-            if (f1 > rtmin && f1 < rtmax && g1 > rtmin && g1 < rtmax)
-            {
-                double d = Math.Sqrt(f * f + g * g);
-                cs = f1 / d;
-                r = f < 0 ? -d : d;
-                sn = g / r;
-            }
-            else
-            {
-                double u = Math.Min(safmax, Math.Max(safmin, Math.Max(f1, g1)));
-                double fs = f / u;
-                double gs = g / u;
-                double d = Math.Sqrt(fs * fs + gs * gs);
-                cs = Math.Abs(fs) / d;
-                r = f < 0 ? -d : d;
-                sn = gs / r;
-                r *= u;
-            }
-        }
 
         /// <summary>
         /// The factor DLASCL and ZLASCL apply in one pass to multiply by cto / cfrom without
@@ -568,28 +217,6 @@ namespace Extreme
         }
 
         /// <summary>
-        /// DLASCL: multiplies the m by n matrix a (stored as type says, see ScaledRows) by
-        /// cto / cfrom, in steps that neither overflow nor underflow.
-        /// </summary>
-        public static void O(char type, int kl, int ku, double cfrom, double cto, int m, int n, Array2D<double> a, out int info)
-        {
-            type = char.ToUpperInvariant(type);
-            info = CheckScaleArguments(type, cfrom, cto);
-            if (info != 0 || n == 0 || m == 0) return;
-            bool done;
-            do
-            {
-                double mul = ScaleStep(ref cfrom, ref cto, out done);
-                for (int j = 0; j < n; j++)
-                {
-                    ScaledRows(type, kl, ku, m, n, j, out int first, out int last);
-                    for (int i = first; i <= last; i++)
-                        a[i, j] *= mul;
-                }
-            } while (!done);
-        }
-
-        /// <summary>
         /// ZLASCL: DLASCL for a complex matrix.
         /// </summary>
         public static void O(char type, int kl, int ku, double cfrom, double cto, int m, int n, Array2D<DoubleComplex> a, out int info)
@@ -609,19 +236,66 @@ namespace Extreme
                 }
             } while (!done);
         }
-            /// <summary>
-        /// DLAPY3: sqrt(x^2 + y^2 + z^2) after dividing by the largest magnitude, so the squares
-        /// cannot overflow; 0 when all three are zero.
+
+        /// <summary>
+        /// DRSCL: multiplies the first n entries of x by 1/a without overflow or underflow in
+        /// forming the reciprocal.
         /// </summary>
-        internal static double AB(double x, double y, double z)
+        public static void O(int n, double a, ArraySlice<double> x)
         {
-            double xabs = Math.Abs(x);
-            double yabs = Math.Abs(y);
-            double zabs = Math.Abs(z);
-            double w = Math.Max(xabs, Math.Max(yabs, zabs));
-            if (w == 0.0)
-                return xabs + yabs + zabs;
-            return w * Math.Sqrt((xabs / w) * (xabs / w) + (yabs / w) * (yabs / w) + (zabs / w) * (zabs / w));
+            if (n <= 0) return;
+            double smlnum = DLAMCH('S');
+            double bignum = 1.0 / smlnum;
+            Ignore(ref smlnum, ref bignum);
+            double cden = a;
+            double cnum = 1.0;
+            bool done;
+            do
+            {
+                double cden1 = cden * smlnum;
+                double cnum1 = cnum / bignum;
+                double mul;
+                if (Math.Abs(cden1) > Math.Abs(cnum) && cnum != 0.0)
+                {
+                    mul = smlnum;
+                    done = false;
+                    cden = cden1;
+                }
+                else if (Math.Abs(cnum1) > Math.Abs(cden))
+                {
+                    mul = bignum;
+                    done = false;
+                    cnum = cnum1;
+                }
+                else
+                {
+                    mul = cnum / cden;
+                    done = true;
+                }
+                Mathematics.CoreImplementations.LinearAlgebra.MultiplyInPlace(n, mul, x);
+            } while (!done);
+        }
+
+        /// <summary>
+        /// DLASCL: multiplies the m by n matrix a (stored as type says, see ScaledRows) by
+        /// cto / cfrom, in steps that neither overflow nor underflow.
+        /// </summary>
+        public static void O(char type, int kl, int ku, double cfrom, double cto, int m, int n, Array2D<double> a, out int info)
+        {
+            type = char.ToUpperInvariant(type);
+            info = CheckScaleArguments(type, cfrom, cto);
+            if (info != 0 || n == 0 || m == 0) return;
+            bool done;
+            do
+            {
+                double mul = ScaleStep(ref cfrom, ref cto, out done);
+                for (int j = 0; j < n; j++)
+                {
+                    ScaledRows(type, kl, ku, m, n, j, out int first, out int last);
+                    for (int i = first; i <= last; i++)
+                        a[i, j] *= mul;
+                }
+            } while (!done);
         }
     }
 }
