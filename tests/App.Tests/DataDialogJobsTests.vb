@@ -34,7 +34,7 @@ Public Class DataDialogJobsTests
         Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
         Dim sheet = grid.DataSheet
         ReportSettings.SortColumnIndex = sheet.ColumnCount
-        ReportSettings.SessionFolder = IO.Path.GetTempPath()
+        ReportSettings.SessionFolder = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())).FullName & IO.Path.DirectorySeparatorChar
         ExportHelpers.SetCellValueSafe(sheet, 1, 6, 1.0) : ExportHelpers.SetCellValueSafe(sheet, 2, 6, 2.0)
         ExportHelpers.SetCellValueSafe(sheet, 1, 7, 3.0) : ExportHelpers.SetCellValueSafe(sheet, 2, 7, 4.0)
         Dim dialog As BRAVATRO.SpreadStackDataFrm = AppContext.ChartFormFactory.GetSpreadStackForm()
@@ -54,7 +54,7 @@ Public Class DataDialogJobsTests
     <Fact>
     Public Sub ValueLabelsTypedOnTheDialogGridGoToTheActiveColumn()
         Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
-        ReportSettings.SessionFolder = IO.Path.GetTempPath()
+        ReportSettings.SessionFolder = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())).FullName & IO.Path.DirectorySeparatorChar
         ReDim ReportSettings.ReportLayout.Name(10)
         grid.DataSheet.SetActiveCell(0, 2)
         Dim dialog As New BRAVATRO.ValueLabelFrm()
