@@ -1,0 +1,19 @@
+Imports Charting
+
+Public Class ChartSettingsTextTests
+    <Fact>
+    Public Sub PenWrittenAsSettingsTextAndReadBackKeepsItsValues()
+        Dim pen As New ChartStructures.PenType
+        pen.Version = 2 : pen.Color = &HFF00FF : pen.ColorX = Drawing.Color.FromArgb(&H7F102030)
+        pen.Pattern = 3 : pen.Pen = 4 : pen.Width = 5 : pen.PenX = 6
+        Dim read As New ChartStructures.PenType
+        read.Deserialize(pen.Serialize())
+        Assert.Equal(2, read.Version)
+        Assert.Equal(&HFF00FF, read.Color)
+        Assert.Equal(&H7F102030, read.ColorX.ToArgb())
+        Assert.Equal(3, read.Pattern)
+        Assert.Equal(4, read.Pen)
+        Assert.Equal(5, read.Width)
+        Assert.Equal(6, read.PenX)
+    End Sub
+End Class
