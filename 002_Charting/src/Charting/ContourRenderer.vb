@@ -67,9 +67,9 @@ Friend Sub RenderContour( _
   ' Define the meta file
   e.Meta.SetOrientation(e.PlotData.Orientation)
 
-  ' Fix up metafile name
+  ' An existing metafile of that name is deleted before a new one is created
   If FileHelpers.TextLength(d.SPL.MetaFileName) <> 0 Then
-    FileHelpers.ChangeDirIfFirstCharIs(d.SPL.MetaFileName)
+    FileHelpers.DeleteFile(d.SPL.MetaFileName)
   End If
   e.MFName = d.SPL.MetaFileName
 
