@@ -141,13 +141,13 @@ Partial Module BoxPlotModule
 			Zpitl = RxAxis.Ref.DataMinNice
 			RxAxis.Ref.NMajor = 0 : RxAxis.Ref.NMinor = 0
 
-			If (RxAxis.Ref.MaxLine <> -1.7E+308) And (RxAxis.Ref.MaxLine <> SymbolConstants.NoLineValue) Then Zpith = MathHelper.ScaleValue(RxAxis.Ref.DataMaxNice, RxAxis.Ref.MaxLine)
+			If (RxAxis.Ref.MaxLine <> -1.7E+308) And (RxAxis.Ref.MaxLine <> ReportSettings.cConstDEFAULTSPLINTERSECT1) Then Zpith = MathHelper.ScaleValue(RxAxis.Ref.DataMaxNice, RxAxis.Ref.MaxLine)
 			If (RxAxis.Ref.MaxRefPt <> -1.7E+308) Then Zpith = MathHelper.ScaleValue(Zpith, RxAxis.Ref.MaxRefPt)
-			If (RxAxis.Ref.MinLine <> -1.7E+308) And (RxAxis.Ref.MinLine <> SymbolConstants.NoLineValue) Then Zpitl = MathHelper.Smaller(RxAxis.Ref.DataMinNice, RxAxis.Ref.MinLine)
+			If (RxAxis.Ref.MinLine <> -1.7E+308) And (RxAxis.Ref.MinLine <> ReportSettings.cConstDEFAULTSPLINTERSECT1) Then Zpitl = MathHelper.Smaller(RxAxis.Ref.DataMinNice, RxAxis.Ref.MinLine)
 			If (RxAxis.Ref.MinRefPt <> -1.7E+308) Then Zpitl = MathHelper.Smaller(Zpitl, RxAxis.Ref.MinRefPt)
 			If (RxAxis.Ref.MajorType = 3) Then
-				MajorPointValuesToTics(RxAxis.Ref.MajorList, RxAxis.Ref.NMajor, RxAxis.Ref.XMajor)
-				MajorPointValuesToTics(RxAxis.Ref.MinorList, RxAxis.Ref.NMinor, RxAxis.Ref.XMinor)
+				ListParser.cMJSortList(RxAxis.Ref.MajorList, RxAxis.Ref.NMajor, RxAxis.Ref.XMajor)
+				ListParser.cMJSortList(RxAxis.Ref.MinorList, RxAxis.Ref.NMinor, RxAxis.Ref.XMinor)
 				If (RxAxis.Ref.NMajor > 0) Then
 					Zpith = MathHelper.ScaleValue(Zpith, RxAxis.Ref.XMajor(RxAxis.Ref.NMajor))
 					Zpitl = MathHelper.Smaller(Zpitl, RxAxis.Ref.XMajor(1))
@@ -185,7 +185,7 @@ Partial Module BoxPlotModule
 						If DoGrp2 Then RxAxis.Ref.RefLab(I) = Rfinp.Grp2Name(I)
 						If Not DoGrp2 Then RxAxis.Ref.RefLab(I) = Rfinp.Grp1Name(I)
 						RxAxis.Ref.Label.Text = RxAxis.Ref.RefLab(I)
-						Call AxisGeometry.TxtDim(RxAxis.Ref.Label, lev1, lev2, Rgr)
+						Call TextMeasurer.MeasureText(RxAxis.Ref.Label, lev1, lev2, Rgr)
 						If RxAxis.Ref.LabWidth < lev1 Then RxAxis.Ref.LabWidth = lev1
 						If RxAxis.Ref.LabHeight < lev2 Then RxAxis.Ref.LabHeight = lev2
 					Next I
@@ -278,7 +278,7 @@ Partial Module BoxPlotModule
 			End Select
 
 
-			Call ResetMinMax(RxAxis.Ref.Minimum, RxAxis.Ref.Maximum)
+			Call PlotCalculations.ExpandAxisRange(RxAxis.Ref.Minimum, RxAxis.Ref.Maximum, AxPlot)
 
 		End Sub
 
