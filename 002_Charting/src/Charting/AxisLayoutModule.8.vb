@@ -183,7 +183,7 @@ Partial Module AxisLayoutModule
                 Order(i) = i
             Next
 
-            moveLblsToRightPlace()
+            SetSubOrder()
 
             'Extra Line Initialization
             ReDim ExtraLines(1000)
