@@ -82,8 +82,8 @@ Namespace Charting
             '******************************************************************************
             'Global variables
             e.SetPlotTypeAndFactors()
-            If FileHelpers.IsTiffName(d.SPL.MetaFileName) Then
-                FileHelpers.Tiffname(d.SPL.MetaFileName)
+            If FileHelpers.TextLength(d.SPL.MetaFileName) <> 0 Then
+                FileHelpers.DeleteFile(d.SPL.MetaFileName)
             End If
             e.MFName = d.SPL.MetaFileName
             e.Meta.SetOrientation(e.PD.Orientation)
