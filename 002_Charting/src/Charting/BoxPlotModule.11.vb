@@ -397,7 +397,7 @@ Partial Module BoxPlotModule
                 .Ref.Label.ResetText(1, "")
                 .Ref.Label.ApplyStyle(3)
                 .Ref.Label.ApplyStyle(4)
-                .Ref.Format.DefineNumTextFormat(0)
+                .Ref.Format.ResetDefaults(0)
                 .Ref.Characters = 8
                 .Ref.NumRefs = 0
                 ' With NumRefs = 0 both arrays still hold one slot, index 0, which is set to zero
@@ -436,7 +436,7 @@ Partial Module BoxPlotModule
                 .Ref.Label.ResetText(1, "")
                 .Ref.Label.ApplyStyle(4)
                 .Ref.Label.ApplyStyle(3)
-                .Ref.Format.DefineNumTextFormat(0)
+                .Ref.Format.ResetDefaults(0)
                 .Ref.Characters = 8
                 .Ref.NumRefs = 0
                 ' Same single placeholder slot as on the left axis: NumRefs = 0 still leaves index
@@ -458,10 +458,10 @@ Partial Module BoxPlotModule
             End With
 
             'Grid lines to off and x and y
-            Axis(0).GridMajor.DefinePen(Inactive)
-            Axis(0).GridMinor.DefinePen(Inactive)
-            Axis(1).GridMajor.DefinePen(Inactive)
-            Axis(1).GridMinor.DefinePen(Inactive)
+            Axis(0).GridMajor.DefinePen(_ActivateType.Inactive)
+            Axis(0).GridMinor.DefinePen(_ActivateType.Inactive)
+            Axis(1).GridMajor.DefinePen(_ActivateType.Inactive)
+            Axis(1).GridMinor.DefinePen(_ActivateType.Inactive)
             ' Grid lines are on for the top and bottom axes and off for the left and right axes.
             Axis(2).GridMajor.DefinePen(_ActiveType.Active)
             Axis(2).GridMinor.DefinePen(_ActiveType.Active)

@@ -319,7 +319,7 @@ Partial Module BoxPlotModule
                                 'Center the line with respect to the symbol space requested by the user
                                 lineLeft = lineLeft + (plot.Legend.Entry(plot.Legend.EntryId).SymbolSpace - connectorWidth) / 2
                                 lineRight = lineLeft + connectorWidth
-                                LineRenderer.DrawConnector(0, lineLeft, lineY, lineRight, lineYEnd, connector.Line, g)
+                                ChartAxisHelpers.DrawLineSegment(0, lineLeft, lineY, lineRight, lineYEnd, connector.Line, g)
                                 ' The text column begins HortText past the legend's inner left
                                 ' margin.
                                 textLeft = plot.Legend.Left + plot.Legend.MarginInside(0) + plot.Legend.Entry(plot.Legend.EntryId).HortText
@@ -961,7 +961,7 @@ Partial Module BoxPlotModule
                                                 ' The connector is drawn first, then the text, then
                                                 ' the symbol, so the symbol paints over the middle
                                                 ' of the line.
-                                                LineRenderer.DrawConnector(0, symLineLeft, symLineY, symLineRight, symLineYEnd, connector.Line, g)
+                                                ChartAxisHelpers.DrawLineSegment(0, symLineLeft, symLineY, symLineRight, symLineYEnd, connector.Line, g)
                                                 'Set the text string and draw it
                                                 symTextLeft = plot.Legend.Left + plot.Legend.MarginInside(0) + plot.Legend.Entry(plot.Legend.EntryId).HortText
                                                 '*****************************************************************
