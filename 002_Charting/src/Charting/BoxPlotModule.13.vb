@@ -66,7 +66,7 @@ Partial Module BoxPlotModule
 
             ' For one factor this gives 0, otherwise 2. The symbol, fill and percentile defaults
             ' below use it as their format source.
-            Dim iFormat As Integer = StorageHelper.GetNumFactorsValue(NumFactors, 0, 2)
+            Dim iFormat As Integer = StorageHelper.SelectByFactorCount(NumFactors, 0, 2)
 
             Dim i As Integer
 
@@ -324,7 +324,7 @@ Partial Module BoxPlotModule
             End If
             ' For one factor this keeps the form-dependent caption chosen above. For two factors
             ' it is replaced by a fixed caption.
-            s = StorageHelper.GetNumFactorsValue(NumFactors, s, StringTable2.GetText(531665))
+            s = StorageHelper.SelectByFactorCount(NumFactors, s, StringTable2.GetText(531665))
             Legend.Label.SetText(1, s)
             Legend.Label.ResetLayout(5)
 
@@ -381,7 +381,7 @@ Partial Module BoxPlotModule
             Legend.TLabWidthSource = 0
             ' This is 4 entries for one factor and 8 for two. The arrays run from index 0, but
             ' captions are written only from index 1 upward.
-            Legend.NumTLab = StorageHelper.GetNumFactorsValue(NumFactors, 4, 8)
+            Legend.NumTLab = StorageHelper.SelectByFactorCount(NumFactors, 4, 8)
             ReDim Legend.TLab(Legend.NumTLab)
             Dim iz As Integer
             For iz = 0 To Legend.NumTLab
