@@ -154,10 +154,10 @@ Partial Module BoxPlotModule
             ReDim Box.Side(1)
 
             ' These parts are reset before any field is read into them.
-            Legend.InitializeStructure() 'Initialize the structure
-            Labs.InitializeStructure() 'Initialize the structure
-            PD.InitializeStructure()
-            Meta.InitializeStructure()
+            Legend.Initialize() 'Initialize the structure
+            Labs.Initialize() 'Initialize the structure
+            PD.Initialize()
+            Meta.Initialize()
             O = O + 1
             Me.Version = CInt(ColorConversion.ToDouble2(S(O)))
             O = O + 1
@@ -204,7 +204,7 @@ Partial Module BoxPlotModule
             OverlayAddedPlots = CInt(ColorConversion.ToDouble2(S(O)))
 
             O = O + 1
-            DataLabel.ReadPrivate(S(O))
+            DataLabel.ParseFromString(S(O))
             O = O + 1
             DataLabelPosition = CInt(ColorConversion.ToDouble2(S(O)))
 
@@ -265,21 +265,21 @@ Partial Module BoxPlotModule
             O = O + 1
             Grid25.Parse(S(O))
             O = O + 1
-            Labs.ReadPrivate(S(O))
+            Labs.ParseFourTitles(S(O))
             R = 3
             O = O + 1
-            Legend.ReadPrivate(R, S(O), 17)
+            Legend.Initialize(R, S(O), 17)
 
 
             O = O + 1
-            LegendBP.ReadPrivate(S(O))
+            LegendBP.Parse(S(O))
 
             O = O + 1
             MedianLine.Parse(S(O))
             O = O + 1
             MedianSymbols.Deserialize(S(O))
             O = O + 1
-            Meta.ReadPrivate(S(O))
+            Meta.Parse(S(O))
 
             ' Order takes NumOrder + 1 fields, indexes 0 to NumOrder.
             ReDim Order(NumOrder)
@@ -293,7 +293,7 @@ Partial Module BoxPlotModule
             BuildSubOrder()
 
             O = O + 1
-            PD.ReadPrivate(S(O))
+            PD.ParseText(S(O))
             O = O + 1
             PTile.ReadPrivate(S(O))
             O = O + 1
@@ -316,7 +316,7 @@ Partial Module BoxPlotModule
             Yfactor = MathHelper.ToDoubleOrDefault(ColorConversion.ToDouble2(S(O)), 0)
 
             O = O + 1
-            Ex.ReadPrivate(S(O))
+            Ex.Parse(S(O))
 
             O = O + 1
             Density.Version = CInt(ColorConversion.ToDouble2(S(O)))

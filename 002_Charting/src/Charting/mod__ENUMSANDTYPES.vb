@@ -41,10 +41,10 @@ Partial Public Structure RosePlotType
                 ReDim GridLine1(1)
                 ReDim GridLine2(1)
 
-                Legend.init()
+                Legend.Initialize()
                 Labs.init()
-                PlotData.init()
-                Meta.init()
+                PlotData.Initialize()
+                Meta.Initialize()
 
                 i += 1
                 ' CInt rounds to the nearest integer with ties to even, so a stored 2.5 becomes 2
@@ -123,7 +123,7 @@ Partial Public Structure RosePlotType
                 Next
 
                 i += 1
-                PlotData.assignFromInputString(pList(i))
+                PlotData.ParseText(pList(i))
 
                 i += 1
                 Symbols.Deserialize(pList(i))
@@ -388,7 +388,7 @@ Partial Public Structure RosePlotType
 
             Next
 
-            ToDelimitedString &= s & PlotData.assignOutputString
+            ToDelimitedString &= s & PlotData.Serialize
 
             ToDelimitedString &= s & Symbols.Serialize
 
