@@ -400,7 +400,7 @@ Partial Module BoxPlotModule
                             'Line End X
                             EndX = BeginX + SymbolLength
 
-                            Call LineHelper.DrawLine(0, BeginX, VPos1, EndX, EndY, GT, g)
+                            Call LineRenderer.DrawLine(0, BeginX, VPos1, EndX, EndY, GT, g)
 
                             'Text
                             HPos1 = Legend.Left + Legend.MarginInside(0) + _
