@@ -132,14 +132,20 @@ Partial Module BoxPlotModule
                                 If Gp(k) = i Then total += 1
                             Next k
                             If total = 0 Then Continue For
+                            ' Each point counts toward the bar nearest its value.
+                            Dim counts(B.HP.NumUniques) As Integer
+                            For k = 1 To B.PD.N
+                                If Gp(k) <> i Then Continue For
+                                Dim nearest As Integer = 1
+                                For j = 2 To B.HP.NumUniques
+                                    If Math.Abs(PY(iUse(k)) - B.HP.U(j)) < Math.Abs(PY(iUse(k)) - B.HP.U(nearest)) Then nearest = j
+                                Next j
+                                If B.HP.NumUniques > 0 Then counts(nearest) += 1
+                            Next k
                             For j = 1 To B.HP.NumUniques
-                                Dim c As Integer = 0
-                                For k = 1 To B.PD.N
-                                    If Gp(k) = i AndAlso PY(iUse(k)) = B.HP.U(j) Then c += 1
-                                Next k
-                                If c = 0 Then Continue For
+                                If counts(j) = 0 Then Continue For
                                 Dim vp As Integer = VPix(B.HP.U(j))
-                                Dim r() As Point = Rect(center, center + CInt(2 * half * c / total), vp - 1, vp + 1)
+                                Dim r() As Point = Rect(center, center + CInt(2 * half * counts(j) / total), vp - 1, vp + 1)
                                 FillShape(r, FillOf(B.HP.Histo.FillG, i))
                             Next j
                         End If
