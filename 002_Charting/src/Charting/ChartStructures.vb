@@ -642,8 +642,8 @@ Partial Module ChartStructures
         Implements ICloneable
         Public Active As Integer
         Public Valid As Integer
-        Public LocationX As Double
-        Public LocationY As Double
+        Public LocationX As String
+        Public LocationY As String
 
         Friend Function Clone() As Object Implements ICloneable.Clone
             Return DirectCast(MemberwiseClone(), SymbolRefStructure)
