@@ -229,13 +229,13 @@ namespace Extreme
                 int count = nonzeroRowCounts[i];
                 if (count == 0) continue;
 
-                var row = ((ISparseVectorStorage<double>)rowTuples[i]).GetStorage();
+                var row = ((QO<double>)rowTuples[i]).FE();
                 for (int i2 = i + 1; i2 < nonzeroRowCounts.Length; i2++)
                 {
                     if (removedRows[i2]) continue;
                     if (nonzeroRowCounts[i2] != count) continue;
 
-                    var other = ((ISparseVectorStorage<double>)rowTuples[i2]).GetStorage();
+                    var other = ((QO<double>)rowTuples[i2]).FE();
                     bool proportional = true;
                     double minRatio = double.MaxValue;
                     double maxRatio = double.MinValue;
@@ -244,7 +244,7 @@ namespace Extreme
                     // comparison stops at the first column index that differs.
                     for (int k = 0; k < count; k++)
                     {
-                        if (row.Indices[row.Start + k] != other.Indices[other.Start + k])
+                        if (row.Indexes[row.Beg + k] != other.Indexes[other.Beg + k])
                         {
                             proportional = false;
                             break;
@@ -252,7 +252,7 @@ namespace Extreme
                         // Proportional means every entrywise ratio agrees within a relative
                         // tolerance of 1e-12. For example, rows (2, 4) and (1, 2) give ratios 2
                         // and 2, so the factor is 2.
-                        double ratio = row.Values[row.Start + k] / other.Values[other.Start + k];
+                        double ratio = row.Values[row.Beg + k] / other.Values[other.Beg + k];
                         minRatio = Math.Min(ratio, minRatio);
                         maxRatio = Math.Max(ratio, maxRatio);
                         if (Math.Abs(maxRatio - minRatio) > 1e-12 * (Math.Abs(maxRatio) + Math.Abs(minRatio)))
@@ -312,24 +312,24 @@ namespace Extreme
                 int count = nonzeroColumnCounts[j];
                 if (count == 0) continue;
 
-                var column = ((ISparseVectorStorage<double>)model.ConstraintMatrix.GetColumn(j)).GetStorage();
+                var column = ((QO<double>)model.ConstraintMatrix.GetColumn(j)).FE();
                 for (int j2 = j + 1; j2 < nonzeroColumnCounts.Length; j2++)
                 {
                     if (removedColumns[j2]) continue;
                     if (nonzeroColumnCounts[j2] != count) continue;
 
-                    var other = ((ISparseVectorStorage<double>)model.ConstraintMatrix.GetColumn(j2)).GetStorage();
+                    var other = ((QO<double>)model.ConstraintMatrix.GetColumn(j2)).FE();
                     bool proportional = true;
                     double minRatio = double.MaxValue;
                     double maxRatio = double.MinValue;
                     for (int k = 0; k < count; k++)
                     {
-                        if (column.Indices[column.Start + k] != other.Indices[other.Start + k])
+                        if (column.Indexes[column.Beg + k] != other.Indexes[other.Beg + k])
                         {
                             proportional = false;
                             break;
                         }
-                        double ratio = column.Values[column.Start + k] / other.Values[other.Start + k];
+                        double ratio = column.Values[column.Beg + k] / other.Values[other.Beg + k];
                         minRatio = Math.Min(ratio, minRatio);
                         maxRatio = Math.Max(ratio, maxRatio);
                         if (Math.Abs(maxRatio - minRatio) > 1e-12 * (Math.Abs(maxRatio) + Math.Abs(minRatio)))
@@ -540,12 +540,12 @@ namespace Extreme
                     result = true;
                     int k = -1;
                     double a = 0.0;
-                    var rowTuple = ((ISparseVectorStorage<double>)rowTuples[i]).GetStorage();
-                    for (int k1 = rowTuple.Start; k1 < rowTuple.End; k1++)
+                    var rowTuple = ((QO<double>)rowTuples[i]).FE();
+                    for (int k1 = rowTuple.Beg; k1 < rowTuple.End; k1++)
                     {
-                        if (!removedColumns[rowTuple.Indices[k1]])
+                        if (!removedColumns[rowTuple.Indexes[k1]])
                         {
-                            k = rowTuple.Indices[k1];
+                            k = rowTuple.Indexes[k1];
                             a = rowTuple.Values[k1];
                             break;
                         }
@@ -684,10 +684,10 @@ namespace Extreme
 
                 double low = 0.0;
                 double up = 0.0;
-                var rowTuple = ((ISparseVectorStorage<double>)rowTuples[i]).GetStorage();
-                int start = rowTuple.Start;
+                var rowTuple = ((QO<double>)rowTuples[i]).FE();
+                int start = rowTuple.Beg;
                 int end = rowTuple.End;
-                int[] indices = rowTuple.Indices;
+                int[] indices = rowTuple.Indexes;
                 double[] values = rowTuple.Values;
                 for (int k = start; k < end; k++)
                 {
@@ -746,10 +746,10 @@ namespace Extreme
                     {
                         // Forcing constraint, the variables need to attain the bounds
                         // that minimize the row. Fix them there and eliminate the row.
-                        var rowTuple = ((ISparseVectorStorage<double>)rowTuples[i]).GetStorage();
-                        for (int k = rowTuple.Start; k < rowTuple.End; k++)
+                        var rowTuple = ((QO<double>)rowTuples[i]).FE();
+                        for (int k = rowTuple.Beg; k < rowTuple.End; k++)
                         {
-                            int column = rowTuple.Indices[k];
+                            int column = rowTuple.Indexes[k];
                             if (removedColumns[column])
                                 continue;
 
@@ -782,10 +782,10 @@ namespace Extreme
                     {
                         // Forcing constraint, the variables need to attain the bounds
                         // that maximize the row. Fix them there and eliminate the row.
-                        var rowTuple = ((ISparseVectorStorage<double>)rowTuples[i]).GetStorage();
-                        for (int k = rowTuple.Start; k < rowTuple.End; k++)
+                        var rowTuple = ((QO<double>)rowTuples[i]).FE();
+                        for (int k = rowTuple.Beg; k < rowTuple.End; k++)
                         {
-                            int column = rowTuple.Indices[k];
+                            int column = rowTuple.Indexes[k];
                             if (removedColumns[column])
                                 continue;
 
@@ -822,10 +822,10 @@ namespace Extreme
                     else if (tightenBounds)
                     {
                         // Try to tighten variable bounds.
-                        var rowTuple = ((ISparseVectorStorage<double>)rowTuples[i]).GetStorage();
-                        for (int k = rowTuple.Start; k < rowTuple.End; k++)
+                        var rowTuple = ((QO<double>)rowTuples[i]).FE();
+                        for (int k = rowTuple.Beg; k < rowTuple.End; k++)
                         {
-                            int column = rowTuple.Indices[k];
+                            int column = rowTuple.Indexes[k];
                             if (removedColumns[column])
                                 continue;
 
@@ -898,10 +898,10 @@ namespace Extreme
                 double l = model.GetRowLowerBound(i) - upper[i];
                 if (Elementary.IsInfinite(u) && Elementary.IsInfinite(l)) continue;
 
-                var rowTuple = ((ISparseVectorStorage<double>)rowTuples[i]).GetStorage();
-                for (int k = rowTuple.Start; k < rowTuple.End; k++)
+                var rowTuple = ((QO<double>)rowTuples[i]).FE();
+                for (int k = rowTuple.Beg; k < rowTuple.End; k++)
                 {
-                    int column = rowTuple.Indices[k];
+                    int column = rowTuple.Indexes[k];
                     if (removedColumns[column])
                         continue;
 

@@ -8,7 +8,7 @@ namespace Extreme.Mathematics.LinearAlgebra
     /// <see cref="SparseCompressedColumnMatrix{T}"/>, which holds the elements.
     /// </summary>
     [Serializable]
-    public sealed class SparseCompressedColumnMatrix : SparseMatrix
+    public sealed partial class SparseCompressedColumnMatrix : SparseMatrix
     {
         readonly SparseCompressedColumnMatrix<double> data;
 

@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using Extreme.Mathematics.LinearAlgebra;
 
 namespace Extreme.Mathematics.Optimization
 {
@@ -79,11 +80,66 @@ namespace Extreme.Mathematics.Optimization
         /// <summary>
         /// Solves the linear program and returns the values of the variables in the order they
         /// were added. When there is no optimal solution, <see cref="Status"/> says why and the
-        /// values are NaN.
+        /// values are NaN. The program is first reduced by presolving (empty, singleton and
+        /// forcing rows, fixed and empty columns); the reduced program goes to the simplex
+        /// method and its solution is mapped back.
         /// </summary>
         public Vector Solve()
         {
-            int n = variables.Count;
+            int n = variables.Count, m = constraints.Count;
+            // The simplex minimizes; a maximum is found as the minimum of the negated costs.
+            double direction = alg == ExtremumType.Maximum ? -1 : 1;
+            SparseCompressedColumnMatrix matrix = Matrix.CreateSparse(m, n);
+            matrix.BeginFill();
+            double[] objective = new double[n + m];
+            double[] lower = new double[n + m];
+            double[] upper = new double[n + m];
+            for (int j = 0; j < n; j++)
+            {
+                for (int i = 0; i < m; i++)
+                {
+                    Vector a = constraints[i].Coefficients;
+                    if (j < a.Length && a[j] != 0)
+                        matrix.SetValueAtFilling(a[j], i, j);
+                }
+                objective[j] = direction * variables[j].Cost;
+                lower[j] = variables[j].LowerBound;
+                upper[j] = variables[j].UpperBound;
+            }
+            // The slack of row i is minus its activity, so its bounds are the row's bounds negated.
+            for (int i = 0; i < m; i++)
+            {
+                lower[n + i] = -constraints[i].UpperBound;
+                upper[n + i] = -constraints[i].LowerBound;
+            }
+            SparseLinearModel model = new SparseLinearModel(matrix, objective, lower, upper);
+            Stack<PostsolveInformation> postsolve = new Stack<PostsolveInformation>();
+            status = new PresolveAnalyzer(model, postsolve).Analyze();
+            if (status == OptimizationModelStatus.Unknown)
+            {
+                double[] reduced = Solve(model, out status);
+                if (reduced != null)
+                {
+                    model.SolutionValues = Vector.Create(reduced);
+                    while (postsolve.Count > 0)
+                        postsolve.Pop().Undo();
+                }
+            }
+
+            double[] x = new double[n];
+            optimalValue = status == OptimizationModelStatus.Optimal ? 0.0 : double.NaN;
+            for (int j = 0; j < n; j++)
+            {
+                x[j] = status == OptimizationModelStatus.Optimal ? model.SolutionValues[j] : double.NaN;
+                optimalValue += variables[j].Cost * x[j];
+            }
+            return Vector.Create(x);
+        }
+
+        // Solves the (presolved) model: minimize c'x with column bounds and row bounds.
+        static double[] Solve(SparseLinearModel model, out OptimizationModelStatus status)
+        {
+            int n = model.ColumnCount, m = model.RowCount;
             // Each variable is written as offset + sign * y[column] - y[second], with y >= 0.
             double[] offset = new double[n];
             double[] sign = new double[n];
@@ -92,7 +148,7 @@ namespace Extreme.Mathematics.Optimization
             int columns = 0;
             for (int j = 0; j < n; j++)
             {
-                double lower = variables[j].LowerBound, upper = variables[j].UpperBound;
+                double lower = model.LowerBounds[j], upper = model.UpperBounds[j];
                 second[j] = -1;
                 column[j] = columns++;
                 sign[j] = 1;
@@ -107,22 +163,30 @@ namespace Extreme.Mathematics.Optimization
                     second[j] = columns++;
             }
 
+            double[][] coefficients = new double[m][];
+            for (int i = 0; i < m; i++)
+                coefficients[i] = new double[n];
+            foreach (RowColumnValueTriplet entry in model.ConstraintMatrix.NonzeroComponents)
+                coefficients[entry.Row][entry.Column] = entry.Value;
+
             List<double[]> rows = new List<double[]>();
             List<int> senses = new List<int>(); // -1: <=, 0: =, 1: >=
             List<double> rhs = new List<double>();
-            foreach (LinearConstraint constraint in constraints)
+            for (int i = 0; i < m; i++)
             {
                 double[] row = new double[columns];
                 double shift = 0;
-                Vector a = constraint.Coefficients;
-                for (int j = 0; j < n && j < a.Length; j++)
+                double[] a = coefficients[i];
+                for (int j = 0; j < n; j++)
                 {
+                    if (a[j] == 0)
+                        continue;
                     row[column[j]] += sign[j] * a[j];
                     if (second[j] >= 0)
                         row[second[j]] -= a[j];
                     shift += a[j] * offset[j];
                 }
-                double lower = constraint.LowerBound, upper = constraint.UpperBound;
+                double lower = model.GetRowLowerBound(i), upper = model.GetRowUpperBound(i);
                 if (lower == upper)
                     AddRow(rows, senses, rhs, row, 0, upper - shift);
                 else
@@ -135,7 +199,7 @@ namespace Extreme.Mathematics.Optimization
             }
             for (int j = 0; j < n; j++)
             {
-                double lower = variables[j].LowerBound, upper = variables[j].UpperBound;
+                double lower = model.LowerBounds[j], upper = model.UpperBounds[j];
                 if (!double.IsInfinity(lower) && !double.IsInfinity(upper))
                 {
                     double[] row = new double[columns];
@@ -144,32 +208,25 @@ namespace Extreme.Mathematics.Optimization
                 }
             }
 
-            // The simplex minimizes; a maximum is found as the minimum of the negated costs.
-            double direction = alg == ExtremumType.Maximum ? -1 : 1;
             double[] cost = new double[columns];
             for (int j = 0; j < n; j++)
             {
-                cost[column[j]] += direction * sign[j] * variables[j].Cost;
+                cost[column[j]] += sign[j] * model.ObjectiveFunction[j];
                 if (second[j] >= 0)
-                    cost[second[j]] -= direction * variables[j].Cost;
+                    cost[second[j]] -= model.ObjectiveFunction[j];
             }
 
             double[] y = Simplex(rows, senses, rhs, cost, out status);
+            if (y == null)
+                return null;
             double[] x = new double[n];
-            optimalValue = y == null ? double.NaN : 0.0;
             for (int j = 0; j < n; j++)
             {
-                if (y == null)
-                {
-                    x[j] = double.NaN;
-                    continue;
-                }
                 x[j] = offset[j] + sign[j] * y[column[j]];
                 if (second[j] >= 0)
                     x[j] -= y[second[j]];
-                optimalValue += variables[j].Cost * x[j];
             }
-            return Vector.Create(x);
+            return x;
         }
 
         static void AddRow(List<double[]> rows, List<int> senses, List<double> rhs, double[] row, int sense, double value)

@@ -1,0 +1,59 @@
+using Extreme.Mathematics;
+using Extreme.Mathematics.Optimization;
+using Xunit;
+
+namespace Extreme.Tests
+{
+    public class SimplexTests
+    {
+        [Fact]
+        public void TwoVariablesUnderThreeConstraintsReachTheVertexOptimum()
+        {
+            // max 3x + 5y s.t. x <= 4, 2y <= 12, 3x + 2y <= 18: the optimum is 36 at (2, 6).
+            // The first two rows are singleton rows that presolving turns into bounds.
+            var lp = new LinearProgram();
+            lp.ExtremumType = ExtremumType.Maximum;
+            lp.AddVariable("x", 3);
+            lp.AddVariable("y", 5);
+            lp.AddLinearConstraint("c1", Vector.Create(1.0, 0.0), ConstraintType.LessThanOrEqual, 4);
+            lp.AddLinearConstraint("c2", Vector.Create(0.0, 2.0), ConstraintType.LessThanOrEqual, 12);
+            lp.AddLinearConstraint("c3", Vector.Create(3.0, 2.0), ConstraintType.LessThanOrEqual, 18);
+            double[] x = lp.Solve().ToArray();
+            Assert.Equal(OptimizationModelStatus.Optimal, lp.Status);
+            Assert.Equal(36, lp.OptimalValue, 9);
+            Assert.Equal(2, x[0], 9);
+            Assert.Equal(6, x[1], 9);
+        }
+
+        [Fact]
+        public void PresolveFixesForcedAndFixedColumnsAndMapsThemBack()
+        {
+            // max x + 2y + 3z + 4w + v s.t. x + y + v <= 5.5, z + w <= 0, z, w >= 0, v = 1.5:
+            // the row z + w <= 0 forces z = w = 0, v is fixed, and the rest is
+            // max x + 2y s.t. x + y <= 4, giving y = 4 and 8 + 1.5 = 9.5 in all.
+            var lp = new LinearProgram();
+            lp.ExtremumType = ExtremumType.Maximum;
+            lp.AddVariable("x", 1);
+            lp.AddVariable("y", 2);
+            lp.AddVariable("z", 3);
+            lp.AddVariable("w", 4);
+            lp.AddVariable("v", 1, 1.5, 1.5);
+            lp.AddLinearConstraint("a", Vector.Create(1.0, 1.0, 0.0, 0.0, 1.0), ConstraintType.LessThanOrEqual, 5.5);
+            lp.AddLinearConstraint("b", Vector.Create(0.0, 0.0, 1.0, 1.0, 0.0), ConstraintType.LessThanOrEqual, 0);
+            double[] x = lp.Solve().ToArray();
+            Assert.Equal(OptimizationModelStatus.Optimal, lp.Status);
+            Assert.Equal(9.5, lp.OptimalValue, 9);
+            Assert.Equal(new[] { 0.0, 4.0, 0.0, 0.0, 1.5 }, x);
+        }
+
+        [Fact]
+        public void AnEmptyRowThatExcludesZeroMakesTheProgramInfeasible()
+        {
+            var lp = new LinearProgram();
+            lp.AddVariable("x", 1);
+            lp.AddLinearConstraint("c", Vector.Create(0.0), ConstraintType.GreaterThanOrEqual, 1);
+            Assert.True(double.IsNaN(lp.Solve()[0]));
+            Assert.Equal(OptimizationModelStatus.Infeasible, lp.Status);
+        }
+    }
+}
