@@ -57,17 +57,17 @@ namespace Extreme {
 		private LinearAlgebra.DenseVector Q;
 		private Matrix P;
 		private LinearAlgebra.DenseVector SX;
-		private WS problem;
+		private QuadraticProgramData problem;
 		private double constant = 1.49011611938476562e-08;
 
 		/// <summary>
 		/// Initializes a new instance of <see cref="VS" />.
 		/// </summary>
 		public VS(QuadraticProgram problem) {
-			this.problem = new WS(problem);
+			this.problem = new QuadraticProgramData(problem);
 		}
 
-		internal VS(WS problem) {
+		internal VS(QuadraticProgramData problem) {
 			this.problem = problem;
 		}
 
@@ -818,7 +818,7 @@ namespace Extreme {
 		private Triple<LinearAlgebra.DenseMatrix, LinearAlgebra.DenseVector, int> QP_GET_A() {
 			int equalityCount = 0;
 			int inequalityCount = 0;
-			for (int i = 0; i < ((WR)problem).get_V(); i++) {
+			for (int i = 0; i < problem.RowCount; i++) {
 				double lower = problem.amr[i];
 				double upper = problem.ams[i];
 				// A row with both limits finite and unequal gives two inequality columns. A row
@@ -833,14 +833,14 @@ namespace Extreme {
 			}
 
 			problem.Z();
-			LinearAlgebra.DenseMatrix constraintMatrix = Matrix.Create(problem.get_Z(), inequalityCount + equalityCount);
+			LinearAlgebra.DenseMatrix constraintMatrix = Matrix.Create(problem.ColumnCount, inequalityCount + equalityCount);
 			LinearAlgebra.DenseVector rhs = Vector.Create(inequalityCount + equalityCount);
 
 			// Equalities fill columns 0..equalityCount-1, and inequalities start right after them.
 			// This is why MA = Third.
 			inequalityCount = equalityCount;
 			equalityCount = 0;
-			for (int i = 0; i < ((WR)problem).get_V(); i++) {
+			for (int i = 0; i < problem.RowCount; i++) {
 				double lower = problem.amr[i];
 				double upper = problem.ams[i];
 				if (Elementary.IsFinite(lower) && Elementary.IsFinite(upper) && lower == upper) {
@@ -984,8 +984,8 @@ namespace Extreme {
 		}
 
 		public void BB() {
-			N = problem.get_Z();
-			P = problem.O;
+			N = problem.ColumnCount;
+			P = problem.QuadraticTerms;
 			NMAX = N;
 			Array2D<double> storage = P.AsDenseMatrix().Storage;
 			// R and C share storage with the problem's Hessian, so the EPS substitution below

@@ -104,7 +104,7 @@ namespace Extreme
             else
                 amt = (SparseCompressedColumnMatrix)linearProgram.Constraints.IB();
 
-            foreach (DecisionVariable variable in linearProgram.Variables.Values)
+            foreach (DecisionVariable variable in linearProgram.Variables)
             {
                 LPV lpVariable = variable as LPV;
                 int position = variable.Position;
@@ -133,7 +133,7 @@ namespace Extreme
                     amn[i] *= -1;
             }
 
-            foreach (Constraint constraint in linearProgram.Constraints)
+            foreach (LinearConstraint constraint in linearProgram.Constraints)
             {
                 int position = constraint.Position;
                 // Constraint bounds are stored negated, and V(int) and Z(int) negate them back.
@@ -207,35 +207,35 @@ namespace Extreme
             }
             double[] newRightHandSideArray = new double[newRowCount + 3 * columnCount];
 
-            cm.ZF();
+            cm.BeginFill();
             // First the structural variables.
             int count = 0;
             foreach (var column in amt.Columns)
             {
                 var mcb = (QO<double>)column;
                 var mcbro = mcb.FE();
-                for (int k = mcbro.get_V(); k < mcbro.get_Z(); ++k)
+                for (int k = mcbro.Beg; k < mcbro.End; ++k)
                 {
-                    int nrf = columnReplacements[mcbro.get_O()[k]];
+                    int nrf = columnReplacements[mcbro.Indexes[k]];
                     if (nrf >= 0)
-                        cm.AG(mcbro.get_O()[k], nrf, count);
+                        cm.SetValueAtFilling(mcbro.Values[k], nrf, count);
                 }
-                cm.AG(1, newRowCount + count, count);
+                cm.SetValueAtFilling(1, newRowCount + count, count);
                 ++count;
             }
             foreach (var column in amt.Columns)
             {
                 var mcb = (QO<double>)column;
                 var mcbro = mcb.FE();
-                for (int k = mcbro.get_V(); k < mcbro.get_Z(); ++k)
+                for (int k = mcbro.Beg; k < mcbro.End; ++k)
                 {
-                    int nrf = columnReplacements[mcbro.get_O()[k]];
+                    int nrf = columnReplacements[mcbro.Indexes[k]];
                     if (nrf >= 0)
-                        cm.AG(-mcbro.get_O()[k], nrf, count);
+                        cm.SetValueAtFilling(-mcbro.Values[k], nrf, count);
                 }
                 // The negative copies reuse the same identity rows as the positive ones, because
                 // count has already advanced by columnCount at this point.
-                cm.AG(-1, newRowCount + count - columnCount, count);
+                cm.SetValueAtFilling(-1, newRowCount + count - columnCount, count);
                 ++count;
             }
 
@@ -256,7 +256,7 @@ namespace Extreme
                 newLowerBoundArray[2 * columnCount + newRowCount + j] = -amp[j] + newLowerBounds[j];
                 newRightHandSideArray[2 * columnCount + newRowCount + j] = -amo[j] + newLowerBounds[j];                
             }
-            WR lp = new WR(((Extreme.Mathematics.Matrix)cm).O, cm.V,
+            WR lp = new WR(cm.RowCount, cm.ColumnCount,
                newObjectArray, newLowerBoundArray, newRightHandSideArray);
             lp.amt = cm;
 
@@ -311,7 +311,7 @@ namespace Extreme
                 matrix2 = (SparseCompressedColumnMatrix)amu.Transpose();
             else
                 matrix2 = (SparseCompressedColumnMatrix)amt.Clone();
-            Extreme.Mathematics.LinearAlgebra.IResizableMatrix resizableMatrix = matrix2;
+            SparseCompressedColumnMatrix resizableMatrix = matrix2;
 
             for (int i = 0; i < di.Count; ++i)
             {
@@ -397,8 +397,8 @@ namespace Extreme
         internal void V(SparseCompressedColumnMatrix objectFunction, double[] constraints, double[] upperBounds, double[] lowerBounds)
         {
             amt = objectFunction;
-            rowCount = ((Extreme.Mathematics.Matrix)objectFunction).O;
-            columnCount = objectFunction.V;
+            rowCount = objectFunction.RowCount;
+            columnCount = objectFunction.ColumnCount;
             amn = constraints;
             amo = upperBounds;
             amp = lowerBounds;
@@ -457,7 +457,7 @@ namespace Extreme
             // only create equal copies.
             if (storageConverter == null)
                 storageConverter = new System.Converter<Extreme.Mathematics.Vector, SU<double>>(ToStorage);
-            return DV.O(vecs, storageConverter);
+            return DV.O(vecs, storageConverter.Invoke);
         }
 
         /// <summary>

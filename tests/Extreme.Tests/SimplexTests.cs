@@ -55,5 +55,24 @@ namespace Extreme.Tests
             Assert.True(double.IsNaN(lp.Solve()[0]));
             Assert.Equal(OptimizationModelStatus.Infeasible, lp.Status);
         }
+
+        [Fact]
+        public void DualActiveSetQuadraticProgramProjectsOntoTheBindingRow()
+        {
+            // min (x - 2)^2 + (y - 1)^2 = 1/2 x'(2I)x - 4x - 2y + 5 s.t. x + y <= 2, x, y >= 0:
+            // the free minimum (2, 1) lies outside, so the optimum is its projection (1.5, 0.5)
+            // on x + y = 2, where 1/2 x'Qx + c'x = 2.5 - 7 = -4.5.
+            var qp = new QuadraticProgram(Matrix.Create(new double[,] { { 2, 0 }, { 0, 2 } }));
+            qp.AddVariable("x", -4);
+            qp.AddVariable("y", -2);
+            qp.AddLinearConstraint("c", Vector.Create(1.0, 1.0), ConstraintType.LessThanOrEqual, 2);
+            var solver = new VS(qp);
+            solver.BB();
+            var report = (OptimizationSolutionReport)solver.SolutionReport;
+            Assert.Equal(OptimizationModelStatus.Optimal, report.ModelStatus);
+            Assert.Equal(1.5, report.Result[0], 9);
+            Assert.Equal(0.5, report.Result[1], 9);
+            Assert.Equal(-4.5, report.OptimalValue, 9);
+        }
     }
 }

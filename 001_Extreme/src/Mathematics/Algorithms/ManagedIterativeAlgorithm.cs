@@ -27,7 +27,13 @@ namespace Extreme.Mathematics.Algorithms
         /// <summary>Gets the report of the last run.</summary>
         public SolutionReport<T> SolutionReport
         {
-            get { return solutionReport; }
+            // An algorithm that solves in one call, outside Run, fills the report it finds here.
+            get
+            {
+                if (solutionReport == null)
+                    solutionReport = CreateSolutionReport();
+                return solutionReport;
+            }
         }
 
         /// <summary>Gets how the algorithm stands.</summary>

@@ -23,6 +23,20 @@ namespace Extreme.Mathematics.LinearAlgebra
         }
 
         /// <summary>
+        /// Adds a column at the right with the entries of <paramref name="column"/>.
+        /// </summary>
+        internal void AppendColumn(Vector column)
+        {
+            if (column.Length != RowCount)
+                throw new DimensionMismatchException(DimensionType.Length, "column", DimensionType.Row);
+            ((Extreme.Mathematics.Generic.LinearAlgebra.IResizableMatrix<double>)data).AppendColumn();
+            columnCount++;
+            foreach (IndexValuePair entry in column.NonzeroComponents)
+                data.InsertEntry(entry.Value, entry.Index, columnCount - 1);
+            nonzeroCount = data.NonzeroCount;
+        }
+
+        /// <summary>
         /// The number of stored entries in each row.
         /// </summary>
         internal int[] GetRowCounts()

@@ -7,5 +7,10 @@ namespace Extreme.Mathematics.Optimization
     {
         internal DecisionVariable(string name)
             : base(name) { }
+
+        /// <summary>
+        /// Gets or sets whether the variable must take an integer value.
+        /// </summary>
+        public bool IsInteger { get; set; }
     }
 }

@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Collections.ObjectModel;
 using Extreme.Mathematics.LinearAlgebra;
 
 namespace Extreme.Mathematics.Optimization
@@ -15,6 +16,13 @@ namespace Extreme.Mathematics.Optimization
         internal ExtremumType alg;
         readonly List<LinearProgramVariable> variables = new List<LinearProgramVariable>();
         readonly List<LinearConstraint> constraints = new List<LinearConstraint>();
+        LinearConstraintCollection constraintCollection;
+        ReadOnlyCollection<LinearProgramVariable> variableCollection;
+
+        /// <summary>
+        /// The constant term of the objective function.
+        /// </summary>
+        internal double alp;
         OptimizationModelStatus status;
         double optimalValue = double.NaN;
 
@@ -25,6 +33,32 @@ namespace Extreme.Mathematics.Optimization
         {
             get { return alg; }
             set { alg = value; }
+        }
+
+        /// <summary>
+        /// Gets the variables in the order they were added.
+        /// </summary>
+        public ReadOnlyCollection<LinearProgramVariable> Variables
+        {
+            get
+            {
+                if (variableCollection == null)
+                    variableCollection = new ReadOnlyCollection<LinearProgramVariable>(variables);
+                return variableCollection;
+            }
+        }
+
+        /// <summary>
+        /// Gets the constraints in the order they were added.
+        /// </summary>
+        public LinearConstraintCollection Constraints
+        {
+            get
+            {
+                if (constraintCollection == null)
+                    constraintCollection = new LinearConstraintCollection(this, constraints);
+                return constraintCollection;
+            }
         }
 
         /// <summary>

@@ -1,28 +1,20 @@
 using System.Collections.Generic;
-using Extreme.Mathematics;
 using Extreme.Mathematics.LinearAlgebra;
 
 namespace Extreme
 {
     /// <summary>
-    /// A linear program in the form the presolver works on: minimize c'x subject to bounds on x
-    /// and on the rows of a sparse constraint matrix. Each row i has a slack s = -a_i'x whose
-    /// bounds follow the column bounds in the bound arrays, so the row range [L, U] is stored as
-    /// the slack range [-U, -L].
+    /// The presolver's view of the data of a linear program (<see cref="WR"/>): minimize c'x
+    /// subject to bounds on x and on the rows of a sparse constraint matrix. Each row i has a
+    /// slack s = -a_i'x whose bounds follow the column bounds in the bound arrays, so the row
+    /// range [L, U] is stored as the slack range [-U, -L].
     /// </summary>
-    internal class SparseLinearModel
+    internal class SparseLinearModel : WR
     {
-        SparseCompressedColumnMatrix constraintMatrix;
-        double[] objectiveFunction;
-        double[] lowerBounds;
-        double[] upperBounds;
-        DenseVector slackLowerBounds;
-        DenseVector slackUpperBounds;
-        List<int> integerColumnIndices = new List<int>();
-
         internal SparseLinearModel(SparseCompressedColumnMatrix constraintMatrix, double[] objective, double[] lowerBounds, double[] upperBounds)
+            : base(constraintMatrix.RowCount, constraintMatrix.ColumnCount, objective, lowerBounds, upperBounds)
         {
-            SetLinearComponents(constraintMatrix, objective, lowerBounds, upperBounds);
+            amt = constraintMatrix;
         }
 
         /// <summary>
@@ -31,30 +23,17 @@ namespace Extreme
         /// </summary>
         internal void SetLinearComponents(SparseCompressedColumnMatrix matrix, double[] objective, double[] lowerBounds, double[] upperBounds)
         {
-            constraintMatrix = matrix;
-            objectiveFunction = objective;
-            this.lowerBounds = lowerBounds;
-            this.upperBounds = upperBounds;
-            int rows = matrix.RowCount, columns = matrix.ColumnCount;
-            slackLowerBounds = Vector.Create(rows, lowerBounds, columns, 1);
-            slackUpperBounds = Vector.Create(rows, upperBounds, columns, 1);
-            SolutionValues = Vector.Create(columns);
-            DualSolution = Vector.Create(rows);
+            V(matrix, objective, lowerBounds, upperBounds);
         }
 
         public SparseCompressedColumnMatrix ConstraintMatrix
         {
-            get { return constraintMatrix; }
-        }
-
-        public int RowCount
-        {
-            get { return constraintMatrix.RowCount; }
-        }
-
-        public int ColumnCount
-        {
-            get { return constraintMatrix.ColumnCount; }
+            get
+            {
+                if (object.ReferenceEquals(amt, null))
+                    amt = (SparseCompressedColumnMatrix)amu.Transpose();
+                return amt;
+            }
         }
 
         /// <summary>
@@ -62,42 +41,46 @@ namespace Extreme
         /// </summary>
         public double[] ObjectiveFunction
         {
-            get { return objectiveFunction; }
+            get { return amn; }
         }
 
         /// <summary>
         /// The constant term of the objective: the cost of the variables fixed by presolving.
         /// </summary>
-        public double ObjectiveConstant { get; set; }
+        public double ObjectiveConstant
+        {
+            get { return amm; }
+            set { amm = value; }
+        }
 
         public double[] LowerBounds
         {
-            get { return lowerBounds; }
+            get { return amo; }
         }
 
         public double[] UpperBounds
         {
-            get { return upperBounds; }
+            get { return amp; }
         }
 
         public DenseVector SlackLowerBounds
         {
-            get { return slackLowerBounds; }
+            get { return amr; }
         }
 
         public DenseVector SlackUpperBounds
         {
-            get { return slackUpperBounds; }
+            get { return ams; }
         }
 
         public double GetRowLowerBound(int row)
         {
-            return -slackUpperBounds[row];
+            return Z(row);
         }
 
         public double GetRowUpperBound(int row)
         {
-            return -slackLowerBounds[row];
+            return V(row);
         }
 
         /// <summary>
@@ -105,16 +88,24 @@ namespace Extreme
         /// </summary>
         public List<int> IntegerColumnIndices
         {
-            get { return integerColumnIndices; }
+            get { return ane; }
         }
 
         public IEnumerable<int> IntegerColumns
         {
-            get { return integerColumnIndices; }
+            get { return ane; }
         }
 
-        public DenseVector SolutionValues { get; set; }
+        public DenseVector SolutionValues
+        {
+            get { return amx; }
+            set { amx = value; }
+        }
 
-        public DenseVector DualSolution { get; set; }
+        public DenseVector DualSolution
+        {
+            get { return AB; }
+            set { AB = value; }
+        }
     }
 }
