@@ -30,8 +30,8 @@ namespace Extreme {
         /// is zero get factor 1, so no later step divides by zero.
         /// </summary>
         public override BS O() {
-            int dimension = anq.get_V();
-            int n = anq.get_Z();
+            int dimension = anq.RowCount;
+            int n = anq.ColumnCount;
             if (dimension == 0 || n == 0) return this;
 
             DenseVector rowmin = Vector.Create(dimension);
@@ -173,8 +173,8 @@ namespace Extreme {
         /// solution and the dual values.
         /// </summary>
         public override void V() {
-            int rowCount = anq.get_V();
-            int columnCount = anq.get_Z();
+            int rowCount = anq.RowCount;
+            int columnCount = anq.ColumnCount;
             if (rowCount == 0 || columnCount == 0)
                 return;
 

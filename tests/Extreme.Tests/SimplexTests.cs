@@ -74,5 +74,35 @@ namespace Extreme.Tests
             Assert.Equal(0.5, report.Result[1], 9);
             Assert.Equal(-4.5, report.OptimalValue, 9);
         }
+
+        [Fact]
+        public void PowerOfTwoScalingOfTheModelIsUndoneWithTheSolution()
+        {
+            // A = [4 1; 2 16]: every row spreads less than the tightest column (ratio 2), so the
+            // columns are scaled first, by 4 and 16, giving [1 1/16; 1/2 1]; the row maxima are
+            // then 1. The costs (8, 32) are divided by the column factors, and a scaled solution
+            // (4, 16) maps back to (1, 1).
+            var matrix = Matrix.CreateSparse(2, 2);
+            matrix.BeginFill();
+            matrix.SetValueAtFilling(4, 0, 0);
+            matrix.SetValueAtFilling(2, 1, 0);
+            matrix.SetValueAtFilling(1, 0, 1);
+            matrix.SetValueAtFilling(16, 1, 1);
+            double inf = double.PositiveInfinity;
+            var model = new SparseLinearModel(matrix, new double[] { 8, 32, 0, 0 },
+                new double[] { 0, 0, -10, -20 }, new double[] { inf, inf, inf, inf });
+            var scaling = new JS(model);
+            scaling.O();
+            Assert.Equal(new[] { 1.0, 0.5, 0.0625, 1.0 }, model.ConstraintMatrix.ToArray(MatrixElementOrder.ColumnMajor));
+            Assert.Equal(2, model.ObjectiveFunction[0]);
+            Assert.Equal(2, model.ObjectiveFunction[1]);
+            model.SolutionValues[0] = 4;
+            model.SolutionValues[1] = 16;
+            scaling.V();
+            Assert.Equal(new[] { 4.0, 2.0, 1.0, 16.0 }, model.ConstraintMatrix.ToArray(MatrixElementOrder.ColumnMajor));
+            Assert.Equal(8, model.ObjectiveFunction[0]);
+            Assert.Equal(1, model.SolutionValues[0]);
+            Assert.Equal(1, model.SolutionValues[1]);
+        }
     }
 }
