@@ -7,7 +7,7 @@ namespace Extreme.Mathematics
     /// An arbitrary precision binary floating-point number: an integer mantissa times a power of
     /// two. Sums and scalings by powers of two are exact.
     /// </summary>
-    public sealed class BigFloat
+    public sealed partial class BigFloat
     {
         // The value is mantissa * 2^exponent; isNaN marks "not a number".
         private readonly BigInteger mantissa;
@@ -62,6 +62,8 @@ namespace Extreme.Mathematics
         public static BigFloat operator +(BigFloat a, BigFloat b)
         {
             if (a.isNaN || b.isNaN) return NaN;
+            if (a.infinity != 0 || b.infinity != 0)
+                return a.infinity + b.infinity == 0 ? NaN : (a.infinity != 0 ? a : b);
             int e = Math.Min(a.exponent, b.exponent);
             return new BigFloat((a.mantissa << (a.exponent - e)) + (b.mantissa << (b.exponent - e)), e, false);
         }
