@@ -76,7 +76,7 @@ namespace Extreme
             else
             {
                 p = true;
-                if (!Operations<A>.GreaterThan(z, x))
+                if (Operations<A>.GreaterThan(z, x))
                 {
                     r = 2;
                     // When |f|/|g| falls below the E-scaled machine constant, g dominates so

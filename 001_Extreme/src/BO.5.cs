@@ -381,7 +381,7 @@ namespace Extreme
                 if (kase == 0)
                     break;
                 // Multiply by inv(L*D*L') or inv(U*D*U').
-                BO<A>.O(triangle, n, 1, a, ipiv, work.AsArray2DFrom(0, n), out info);
+                BO<A>.Hetrs(triangle, n, 1, a, ipiv, work.AsArray2DFrom(0, n), out info);
             }
 
             // Compute the estimate of the reciprocal condition number.
