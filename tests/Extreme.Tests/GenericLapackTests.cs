@@ -2,6 +2,7 @@ using Extreme.Collections;
 using Extreme.Mathematics;
 using Extreme.Mathematics.Generic;
 using Extreme.Mathematics.Generic.LinearAlgebra.Implementation;
+using Extreme.Mathematics.LinearAlgebra.Complex;
 using Xunit;
 using C = Extreme.Mathematics.Complex<double>;
 
@@ -69,6 +70,26 @@ namespace Extreme.Tests
             Assert.Equal(0.0, b[0, 0].Im, 12);
             Assert.Equal(1.0, b[1, 0].Re, 12);
             Assert.Equal(0.0, b[1, 0].Im, 12);
+        }
+    
+
+        [Fact]
+        public void HermitianCholeskySolvesThroughTheLowerFactor()
+        {
+            // A = [4 2+2i; 2-2i 6] = L L^H with L = [2 0; 1-i 2]. x = [1 i] gives
+            // b = A x = [2+2i, 2+4i].
+            var a = new ComplexHermitianMatrix(2, new[] { new DoubleComplex(4), new DoubleComplex(2, -2),
+                DoubleComplex.Zero, new DoubleComplex(6) }, MatrixTriangle.Lower);
+            var chol = a.GetCholeskyDecomposition(false);
+            var l = chol.LowerTriangularFactor;
+            Assert.Equal(1.0, l[1, 0].Re, 12);
+            Assert.Equal(-1.0, l[1, 0].Im, 12);
+            Assert.Equal(2.0, l[1, 1].Re, 12);
+            var x = chol.Solve(new ComplexDenseVector(2, new[] { new DoubleComplex(2, 2), new DoubleComplex(2, 4) }), false);
+            Assert.Equal(1.0, x[0].Re, 12);
+            Assert.Equal(0.0, x[0].Im, 12);
+            Assert.Equal(0.0, x[1].Re, 12);
+            Assert.Equal(1.0, x[1].Im, 12);
         }
     }
 }

@@ -82,6 +82,15 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
         }
 
         /// <summary>
+        /// The storage as the decompositions (IQ) read and write it.
+        /// </summary>
+        internal Array2D<DoubleComplex> Data
+        {
+            get { return storage; }
+            set { storage = value; }
+        }
+
+        /// <summary>
         /// The identity matrix of the given dimension.
         /// </summary>
         public static ComplexDenseMatrix GetIdentity(int dimension)

@@ -971,6 +971,14 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
 		/// properties can be used to determine which elements belong to the mathematical vector
 		/// in this array.</para>
 		/// </remarks>
+		internal Array1D<DoubleComplex> Data
+		{
+			// The elements from the first one on, for the contiguous vectors the decompositions
+			// (IQ) solve in place.
+			get { return new Array1D<DoubleComplex>(storage.Values, storage.Offset); }
+			set { storage = new ArraySlice<DoubleComplex>(value.Values, value.Offset, 1); }
+		}
+
 		public DoubleComplex[] StorageArray
 		{
 			// This is the live backing array, not a copy. It may be longer than the vector and

@@ -37,6 +37,22 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
             return new ComplexTriangularMatrix(MatrixTriangle.Upper, matrix.RowCount, matrix.ColumnCount, matrix.Storage, MatrixDiagonal.NonUnitDiagonal);
         }
 
+        /// <summary>The lower triangle of the Hermitian <paramref name="matrix"/>, sharing its storage.</summary>
+        public static ComplexTriangularMatrix ExtractLowerTriangle(ComplexHermitianMatrix matrix)
+        {
+            if (ReferenceEquals(matrix, null))
+                throw new ArgumentNullException("matrix");
+            return new ComplexTriangularMatrix(MatrixTriangle.Lower, matrix.RowCount, matrix.ColumnCount, matrix.Data, MatrixDiagonal.NonUnitDiagonal);
+        }
+
+        /// <summary>The upper triangle of the Hermitian <paramref name="matrix"/>, sharing its storage.</summary>
+        public static ComplexTriangularMatrix ExtractUpperTriangle(ComplexHermitianMatrix matrix)
+        {
+            if (ReferenceEquals(matrix, null))
+                throw new ArgumentNullException("matrix");
+            return new ComplexTriangularMatrix(MatrixTriangle.Upper, matrix.RowCount, matrix.ColumnCount, matrix.Data, MatrixDiagonal.NonUnitDiagonal);
+        }
+
         public MatrixTriangle TriangleMode
         {
             get { return triangleMode; }
@@ -156,15 +172,6 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
             for (int i = 0; i < RowCount; i++)
                 result *= GetValue(i, i);
             return result;
-        }
-    }
-
-    /// <summary>The Cholesky decomposition A = L Lᵀ of a complex Hermitian matrix.</summary>
-    internal sealed class HermitianCholeskyDecomposition : ComplexCholeskyDecomposition
-    {
-        public HermitianCholeskyDecomposition(ComplexHermitianMatrix matrix, bool overwrite)
-            : base(matrix, overwrite)
-        {
         }
     }
 }
