@@ -91,5 +91,52 @@ namespace Extreme.Tests
             Assert.Equal(0.0, x[1].Re, 12);
             Assert.Equal(1.0, x[1].Im, 12);
         }
+
+        [Fact]
+        public void SymmetricIndefiniteSolveTakesATwoByTwoPivot()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // A = [0 1 2; 1 0 3; 2 3 0] has a zero diagonal, so the factorization needs a 2 by 2
+            // pivot block (a negative ipiv). x = [1 1 1] gives b = [3 4 5].
+            foreach (var triangle in new[] { MatrixTriangle.Upper, MatrixTriangle.Lower })
+            {
+                var a = new Array2D<double>(new double[] { 0, 1, 2, 1, 0, 3, 2, 3, 0 }, 0, 3);
+                var ipiv = new Array1D<int>(3);
+                BO<double>.O(triangle, 3, a, ipiv, new Array1D<double>(3 * 64), 3 * 64, out int info);
+                Assert.Equal(0, info);
+                Assert.True(ipiv[0] < 0 || ipiv[1] < 0 || ipiv[2] < 0);
+                var b = new Array2D<double>(new double[] { 3, 4, 5 }, 0, 3);
+                BO<double>.V(triangle, 3, 1, a, ipiv, b, out info);
+                for (int i = 0; i < 3; i++)
+                    Assert.Equal(1.0, b[i, 0], 12);
+            }
+        }
+
+        [Fact]
+        public void SymmetricIndefiniteBlockedFactorizationSolves()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // Order 70 is above the block size, so panels of columns are factored (DLASYF) before
+            // the last unblocked step. A(i,j) = 1/(1+|i-j|) off the diagonal, +-(i+1) on it; b is
+            // A times a vector of ones, so the solve must give ones.
+            const int n = 70;
+            foreach (var triangle in new[] { MatrixTriangle.Upper, MatrixTriangle.Lower })
+            {
+                var a = new Array2D<double>(n, n);
+                var b = new Array2D<double>(n, 1);
+                for (int i = 0; i < n; i++)
+                    for (int j = 0; j < n; j++)
+                    {
+                        a[i, j] = i == j ? (i % 2 == 0 ? i + 1 : -(i + 1)) : 1.0 / (1 + System.Math.Abs(i - j));
+                        b[i, 0] += a[i, j];
+                    }
+                var ipiv = new Array1D<int>(n);
+                BO<double>.O(triangle, n, a, ipiv, new Array1D<double>(n * 64), n * 64, out int info);
+                Assert.Equal(0, info);
+                BO<double>.V(triangle, n, 1, a, ipiv, b, out info);
+                for (int i = 0; i < n; i++)
+                    Assert.Equal(1.0, b[i, 0], 10);
+            }
+        }
     }
 }
