@@ -56,4 +56,28 @@ Public Class DataFileImportTests
         Dim f As New DataFile
         Assert.False(f.Open(FileHelpers.StorageFormat.TextInput, Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "none.txt"), True))
     End Sub
+
+    <Fact>
+    Public Sub DelimitedFileOpenedInTheDataWindowFillsTheSheet()
+        Dim folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(folder)
+        Try
+            Dim fileName As String = Path.Combine(folder, "data.csv")
+            File.WriteAllText(fileName, "x,y" & vbLf & "1.5,3" & vbLf & "2,4" & vbLf)
+            Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
+            Dim info As New ImportSettings.FileInfoType
+            info.Name = New String() {fileName, "", "", "", "", "", "", ""}
+            info.Type = ValueModule._FileList.ASCII_CSV
+            info.Delimiter = ","
+            info.VarNamesRow = 1
+            info.LinesPerObs = 1
+            grid.CurrentFile = info
+            grid.LoadFileInfo(True)
+            Assert.Equal(1.5, CDbl(ExportHelpers.GetCellValue(grid.DataSheet, 1, 1)))
+            Assert.Equal(4.0, CDbl(ExportHelpers.GetCellValue(grid.DataSheet, 2, 2)))
+            Assert.Equal("y", CStr(ExportHelpers.GetCellValue(grid.VarInfoSheet, ImportSettings.VariableField.Column2 + 1, 2)))
+        Finally
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
 End Class

@@ -174,6 +174,7 @@ Partial Public NotInheritable Class GridForm
             ReDim ReportSettings.FormulaAreaString(ReportSettings.SortColumnIndex)
             ReDim ReportSettings.IndexName(ReportSettings.SortColumnIndex)
             ReDim ReportSettings.GridType(ReportSettings.SortColumnIndex)
+            ReDim ReportSettings.ColumnKinds(ReportSettings.SortColumnIndex)
 
             InitializeSheets()
 

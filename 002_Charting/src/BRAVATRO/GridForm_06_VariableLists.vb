@@ -120,6 +120,7 @@ Partial Public NotInheritable Class GridForm
         ReDim Preserve ReportSettings.CurrVarName(ReportSettings.SortColumnIndex)
         ReDim Preserve ReportSettings.CurrOneVar(ReportSettings.SortColumnIndex)
         ReDim Preserve ReportSettings.CurrCol(ReportSettings.SortColumnIndex)
+        ReDim Preserve ReportSettings.ColumnKinds(ReportSettings.SortColumnIndex)
         ' Walks downward from the new last index, so each source CurrCol(I - NumCols) is read
         ' before it is overwritten. The ReDim above has already grown the arrays.
         For I As Integer = ReportSettings.SortColumnIndex To LastCol Step -1
@@ -202,6 +203,7 @@ Partial Public NotInheritable Class GridForm
         ReDim Preserve ReportSettings.CurrVarName(ReportSettings.SortColumnIndex)
         ReDim Preserve ReportSettings.CurrOneVar(ReportSettings.SortColumnIndex)
         ReDim Preserve ReportSettings.CurrCol(ReportSettings.SortColumnIndex)
+        ReDim Preserve ReportSettings.ColumnKinds(ReportSettings.SortColumnIndex)
 
         ExportHelpers.SaveVariableInfo(True)
 

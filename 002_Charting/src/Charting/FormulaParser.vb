@@ -708,7 +708,7 @@ Module FormulaParser
 		Dim partCount, itemCount As Integer
 
 		For e As Integer = 1 To ReportSettings.SortColumnIndex
-			If ReportSettings.ColumnTypes(e) = ValueModule.DataKind.Date2 Then
+			If ReportSettings.ColumnKinds(e) = ValueModule.DataKind.Date2 Then
 				count = count + 1
 				dateColumns(count) = e
 				found = True
@@ -776,7 +776,7 @@ Module FormulaParser
 		ReDim dateNames(ReportSettings.SortColumnIndex)
 
 		For e As Integer = 1 To ReportSettings.SortColumnIndex
-			If ReportSettings.ColumnTypes(e) = ValueModule.DataKind.Date2 Then
+			If ReportSettings.ColumnKinds(e) = ValueModule.DataKind.Date2 Then
 				If InStr(UCase(text), ReportSettings.ColumnNames(e), CompareMethod.Binary) <> 0 Then
 					count = count + 1
 					dateNames(count) = ReportSettings.ColumnNames(e)
@@ -1024,7 +1024,7 @@ Module FormulaParser
 		rightSide = sides(2)
 
 		For k As Integer = 1 To ReportSettings.SortColumnIndex
-			If (UCase(leftSide) = ReportSettings.ColumnNames(k)) AndAlso (ReportSettings.ColumnTypes(k) = ValueModule.DataKind.Date2) Then
+			If (UCase(leftSide) = ReportSettings.ColumnNames(k)) AndAlso (ReportSettings.ColumnKinds(k) = ValueModule.DataKind.Date2) Then
 				If ExportHelpers.IsDateText(rightSide) Then
 					rightSide = CStr(CDate(rightSide).ToOADate())
 				End If
