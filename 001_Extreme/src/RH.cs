@@ -1,6 +1,7 @@
 using System;
 using System.Text;
 using System.Globalization;
+using System.Numerics;
 using Extreme.Mathematics;
 
 namespace Extreme
