@@ -145,6 +145,8 @@ Partial Public NotInheritable Class GridForm
 
 		GrdFrmLoadedFlag = True
 
+		Tolerances.LoadChartDefaults()
+
 		Me.ResumeLayout()
 	End Sub
 
