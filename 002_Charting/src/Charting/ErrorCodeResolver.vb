@@ -19,7 +19,7 @@ Partial Module ErrorCodeResolver
                 result = CInt(text)
             Else
                 result = _
-                ExportHelpers.LookupCode(text)
+                ExportHelpers.FindVariableIndex(text)
             End If
 
             ' Zero counts as failure, so an entered "0" is rejected like an unmatched name.
@@ -28,7 +28,7 @@ Partial Module ErrorCodeResolver
                            ReportSettings.SelectionCache.Entries(ReportSettings.SelectionCache.CurrentIndex).Label & _
                            StringTable2.GetText(1220809)
                 Err.Description &= StringTable2.GetText(1220820) & _
-                    FormatHelpers.Quote(text, False)
+                    FormatHelpers.QuoteText(text, False)
                 Err.Raise(33000)
 
             End If
