@@ -1,0 +1,58 @@
+Imports System.Reflection
+Imports System.Linq
+Imports Charting
+
+' The control-chart procedures' panel set-up (their parameters, messages and rulers) is in no
+' file, so the tests give a procedure its parameters and run its own computing step on data in
+' the data window.
+Public Class ControlChartTests
+    Private Shared Sub SetField(target As Object, name As String, value As Object)
+        target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(target, value)
+    End Sub
+
+    Private Shared Function GetField(target As Object, name As String) As Object
+        Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
+    End Function
+
+    Private Shared Sub RunStep(target As Object, name As String)
+        target.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, Nothing)
+    End Sub
+
+    ' Three subgroups of three, one a row in columns 40 to 42: (1, 2, 3), (2, 4, 6), (3, 3, 6).
+    Private Shared Function SubgroupColumns() As ValueModule.ValueType()
+        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
+        Dim data(,) As Double = {{1, 2, 3}, {2, 4, 6}, {3, 3, 6}}
+        Dim columns(3) As ValueModule.ValueType
+        For c As Integer = 1 To 3
+            For r As Integer = 1 To 3
+                ExportHelpers.SetCellValueSafe(sheet, r, 39 + c, data(r - 1, c - 1))
+            Next
+            columns(c).VarNo = 39 + c
+            columns(c).InternalType = BRAVATRO.Enums._InternalType.Numeric
+        Next
+        Return columns
+    End Function
+
+    <Fact>
+    Public Sub XbarLimitsAreTheGrandMeanPlusMinusA2TimesTheMeanRange()
+        ' Means 2, 4, 4 and ranges 2, 4, 3: x-double-bar 10/3, R-bar 3; A2 = 1.023 for n = 3, so
+        ' the limits are 10/3 + 3.069 = 6.402 and 10/3 - 3.069 = 0.264.
+        Dim chart As New ChartParameters()
+        Dim p As New ChartDataModule.QCXbarParmsType
+        p.InputType = 1 : p.NumVars = 3 : p.RowStop = 3 : p.PrimaryMult = 3
+        Using panel As New BRAVATRO.PanelFrm()
+            SetField(chart, "_chartParams", p)
+            SetField(chart, "_panel", panel)
+            SetField(chart, "_messages", Enumerable.Repeat("", 201).ToArray())
+            SetField(chart, "ValueEntries", SubgroupColumns())
+            SetField(chart, "ReplicationIndex", 3)
+            SetField(chart, "PivotIndex", 42)
+            SetField(chart, "DegreesOfFreedom", 1)
+            RunStep(chart, "BuildChartData")
+        End Using
+        p = CType(GetField(chart, "_chartParams"), ChartDataModule.QCXbarParmsType)
+        Assert.Equal(10 / 3.0, p.XCenter(1), 9)
+        Assert.Equal(10 / 3.0 + 1.023 * 3, p.xbarUp(1), 2)
+        Assert.Equal(10 / 3.0 - 1.023 * 3, p.xbarLow(1), 2)
+    End Sub
+End Class
