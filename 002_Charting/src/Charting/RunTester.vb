@@ -5,7 +5,7 @@ Namespace Charting
 ''' and the exact distribution of the rank sum) and the sign test against the hypothesized
 ''' probability HypoProb. Values are used from index 1.
 ''' </summary>
-Module RunTester
+Partial Module RunTester
 
     ''' <summary>Clears a test: counts 0, every statistic and probability -1.7E+308, HypoProb 0.5.</summary>
     Public Sub InitWilcoxon(ByRef w As PassMarkovModule.WilcoxonType)

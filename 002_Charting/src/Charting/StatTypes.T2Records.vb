@@ -5,7 +5,8 @@ Partial Module StatTypes
     ''' The working state of a Hotelling T² analysis: VarCount variables and GroupCount groups
     ''' (Groups(0) the combined or only group), ObsCount observations, the variables, the overall
     ''' result and one result per variable, the number of permutation draws with their per-draw
-    ''' flags and values, and the run status.
+    ''' flags and values, and the run status (for two groups: Groups(1) and (2) the samples,
+    ''' Groups(0) pooled).
     ''' </summary>
     Public Structure AnalysisContext
         Dim VarCount As Integer
@@ -19,6 +20,12 @@ Partial Module StatTypes
         Dim PermutationCount As Integer
         Dim RunFlags() As Integer
         Dim RunValues() As Double
+        ' The two-sample T² setup (BootstrapLimits.ComputeT2Statistics) clears Uvn and sizes Vnv
+        ' to VarCount; Results and Options hold its overall and per-variable results.
+        Dim Uvn As Integer
+        Dim Vnv() As Double
+        Dim Results As ItemRecord
+        Dim Options() As ItemRecord
     End Structure
 
     ''' <summary>One variable of a T² analysis: its name in the report.</summary>
