@@ -53,9 +53,9 @@ Namespace Charting
             ' Both groups take the same alpha from _lowerLimit.
             _groupOneStats.Alpha = _lowerLimit : _groupTwoStats.Alpha = _lowerLimit
             _tTestResult.Equal.HypoValue = _median : _tTestResult.Equal.Alpha = _valueOne : _tTestResult.Unequal.HypoValue = _median : _tTestResult.Unequal.Alpha = _valueOne : _tTestResult.Z.HypoValue = _median : _tTestResult.Z.Alpha = _valueOne
-            ' Sb1z = 0 and B2prob = 1 are neutral defaults. They are set before the early exit, so
+            ' SqrtB1ZScore = 0 and B2prob = 1 are neutral defaults. They are set before the early exit, so
             ' they stay in place when a group is empty.
-            MomentsCalculator.InitializeMoments(_normalityOne) : MomentsCalculator.InitializeMoments(_normalityTwo) : _normalityOne.MaxMoments = 4 : _normalityTwo.MaxMoments = 4 : _normalityOne.Sb1z = 0 : _normalityOne.B2prob = 1 : _normalityTwo.Sb1z = 0 : _normalityTwo.B2prob = 1
+            MomentsCalculator.InitializeMoments(_normalityOne) : MomentsCalculator.InitializeMoments(_normalityTwo) : _normalityOne.MaxMoments = 4 : _normalityTwo.MaxMoments = 4 : _normalityOne.SqrtB1ZScore = 0 : _normalityOne.B2prob = 1 : _normalityTwo.SqrtB1ZScore = 0 : _normalityTwo.B2prob = 1
             BootstrapLimits.InitializeMannWhitney(_mannWhitneyResult)
             BootstrapLimits.InitializeEqualVariance(_equalVariance)
             ' The result records above are reset even when the tests are skipped. No test below
@@ -114,22 +114,22 @@ Namespace Charting
             MomentsCalculator.ComputeNormalityTests(_groupOneStats.N, _scatterX, _valuesOne, _normalityOne)
             MomentsCalculator.ComputeNormalityTests(_groupTwoStats.N, _scatterY, _valuesTwo, _normalityTwo)
 
-            If _boxPlotSeries(0).Options.Active Then
-                _boxPlotSeries(0).GroupOneStats = _groupOneStats
+            If _boxPlotSeries(0).Bootstrap.Active Then
+                _boxPlotSeries(0).Sample1 = _groupOneStats
                 With _boxPlotSeries(0)
                     ' The box plot series gets its own arrays sized to N and filled from elements
                     ' 1 to N.
-                    ReDim .GroupOneValues(CInt(_groupOneStats.N))
+                    ReDim .Observations1(CInt(_groupOneStats.N))
                 End With
                 For _columnIndex = 1 To CInt(_groupOneStats.N)
-                    _boxPlotSeries(0).GroupOneValues(_columnIndex) = _groupOneValues(_columnIndex)
+                    _boxPlotSeries(0).Observations1(_columnIndex) = _groupOneValues(_columnIndex)
                 Next _columnIndex
-                _boxPlotSeries(0).GroupTwoStats = _groupTwoStats
+                _boxPlotSeries(0).Sample2 = _groupTwoStats
                 With _boxPlotSeries(0)
-                    ReDim .GroupTwoValues(CInt(_groupTwoStats.N))
+                    ReDim .Observations2(CInt(_groupTwoStats.N))
                 End With
                 For _columnIndex = 1 To CInt(_groupTwoStats.N)
-                    _boxPlotSeries(0).GroupTwoValues(_columnIndex) = _groupTwoValues(_columnIndex)
+                    _boxPlotSeries(0).Observations2(_columnIndex) = _groupTwoValues(_columnIndex)
                 Next _columnIndex
                 BootstrapLimits.ComputeTwoSampleLimitsV2(_boxPlotSeries(0), _panel)
             End If

@@ -10,7 +10,7 @@ Partial Friend NotInheritable Class BoxPlotBuilder2
 
         ' _lineCount2 is reset first, so the count BuildLayout tests reflects only this call.
         _lineCount2 = 0
-        If (_boxPlotSeries(0).Result.Active = 0) Then Exit Sub
+        If (_boxPlotSeries(0).Bootstrap.Active = 0) Then Exit Sub
 
         Call PlotDialogs.ShowHistogram("", _
         _columns(44).Values(0), _
@@ -18,8 +18,8 @@ Partial Friend NotInheritable Class BoxPlotBuilder2
         _columns(44).DataCount, _
         _lineCount2, _
         _categoryNames, _
-        _boxPlotSeries(0).Result.Nb, _
-        _boxPlotSeries(0).Result.T2B.Diff.X, _
+        _boxPlotSeries(0).Bootstrap.Nb, _
+        _boxPlotSeries(0).Bootstrap.T2B.Diff.X, _
         "<font color=""#0000ff""><u>", _
         "Diff.X", _
         _panel)
@@ -30,8 +30,8 @@ Partial Friend NotInheritable Class BoxPlotBuilder2
         _columns(44).DataCount, _
         _lineCount2, _
         _categoryNames, _
-        _boxPlotSeries(0).Result.Nb, _
-        _boxPlotSeries(0).Result.T2B.M1.X, _
+        _boxPlotSeries(0).Bootstrap.Nb, _
+        _boxPlotSeries(0).Bootstrap.T2B.M1.X, _
         "<font color=""#0000ff""><u>", _
         "M1.X", _
         _panel)
@@ -42,8 +42,8 @@ Partial Friend NotInheritable Class BoxPlotBuilder2
         _columns(44).DataCount, _
         _lineCount2, _
         _categoryNames, _
-        _boxPlotSeries(0).Result.Nb, _
-        _boxPlotSeries(0).Result.T2B.M2.X, _
+        _boxPlotSeries(0).Bootstrap.Nb, _
+        _boxPlotSeries(0).Bootstrap.T2B.M2.X, _
         "<font color=""#0000ff""><u>", _
         "M2.X", _
         _panel)
@@ -55,8 +55,8 @@ Partial Friend NotInheritable Class BoxPlotBuilder2
 
         ' The limits tables always reserve at least six rows. With NAlphas = 3, six rows are
         ' reserved; with NAlphas = 10, ten are.
-        If _boxPlotSeries(0).Result.NAlphas >= 6 Then
-            _alphaRows = _boxPlotSeries(0).Result.NAlphas
+        If _boxPlotSeries(0).Bootstrap.NAlphas >= 6 Then
+            _alphaRows = _boxPlotSeries(0).Bootstrap.NAlphas
         Else
             _alphaRows = 6
         End If
@@ -92,9 +92,9 @@ Partial Friend NotInheritable Class BoxPlotBuilder2
         Call BootstrapLimits.WriteBootDetailReport("", _
         _captionD, _
         _noteOne, _
-        _boxPlotSeries(0).Result.T2B.Diff, _
-        _boxPlotSeries(0).Result.NAlphas, _
-        _boxPlotSeries(0).Result.Alpha, _
+        _boxPlotSeries(0).Bootstrap.T2B.Diff, _
+        _boxPlotSeries(0).Bootstrap.NAlphas, _
+        _boxPlotSeries(0).Bootstrap.Alpha, _
         _pageCount2, _
         _heType)
 
@@ -126,9 +126,9 @@ Partial Friend NotInheritable Class BoxPlotBuilder2
         Call BootstrapLimits.WriteBootDetailReport("", _
         _captionD, _
         _noteOne, _
-        _boxPlotSeries(0).Result.T2B.M1, _
-        _boxPlotSeries(0).Result.NAlphas, _
-        _boxPlotSeries(0).Result.Alpha, _
+        _boxPlotSeries(0).Bootstrap.T2B.M1, _
+        _boxPlotSeries(0).Bootstrap.NAlphas, _
+        _boxPlotSeries(0).Bootstrap.Alpha, _
         _pageCount2, _
         _heType)
 
@@ -155,9 +155,9 @@ Partial Friend NotInheritable Class BoxPlotBuilder2
         Call BootstrapLimits.WriteBootDetailReport("", _
         _captionD, _
         _noteOne, _
-        _boxPlotSeries(0).Result.T2B.M2, _
-        _boxPlotSeries(0).Result.NAlphas, _
-        _boxPlotSeries(0).Result.Alpha, _
+        _boxPlotSeries(0).Bootstrap.T2B.M2, _
+        _boxPlotSeries(0).Bootstrap.NAlphas, _
+        _boxPlotSeries(0).Bootstrap.Alpha, _
         _pageCount2, _
         _heType)
 
@@ -188,12 +188,12 @@ Partial Friend NotInheritable Class BoxPlotBuilder2
 
         ' A CL_Type of 0 means correlation and any other value means covariance. The trailing
         ' space keeps the word apart from the text that follows.
-        If (_boxPlotSeries(0).Result.CL_Type = 0) Then
+        If (_boxPlotSeries(0).Bootstrap.CL_Type = 0) Then
             _fileName = "Correlation "
         Else
             _fileName = "Covariance "
         End If
-        _sheetName = "Data consist of " & _fileName & StringTable2.GetText(828181) & CStr(_boxPlotSeries(0).Result.Nb) & " variables."
+        _sheetName = "Data consist of " & _fileName & StringTable2.GetText(828181) & CStr(_boxPlotSeries(0).Bootstrap.Nb) & " variables."
 
         ReportPrinter.WriteCell(_sheetName, 0, _heType)
         ' Both strings are emptied after the note is written, so no earlier text carries into a

@@ -67,22 +67,14 @@ Partial Module Network
     End Structure
 
     ''' <summary>
-    ''' Size and mean of one sample.
-    ''' </summary>
-    Public Structure SampleSummary
-        Public N As Double
-        Public Mean As Double
-    End Structure
-
-    ''' <summary>
     ''' A two-sample statistic with its bootstrap: the observations of each sample, their
     ''' summaries and the bootstrap settings and results.
     ''' </summary>
     Public Structure PairedStatistic
         Public Observations1() As Double
         Public Observations2() As Double
-        Public Sample1 As SampleSummary
-        Public Sample2 As SampleSummary
+        Public Sample1 As TestResultTypes.MeanType
+        Public Sample2 As TestResultTypes.MeanType
         Public Descriptive_1 As TestResultTypes.MeanType
         Public Bootstrap As BootType
     End Structure
