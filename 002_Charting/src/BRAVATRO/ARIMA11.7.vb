@@ -147,8 +147,8 @@ Partial Public NotInheritable Class ARIMA11
                 LowerBound = SeasonPositions(ColumnIndex2)
                 ' -1.7E+308 marks a missing value, and such points are left off the chart.
                 If Not PlotY = -1.7E+308 Then
-                    KMPlotHelpers.AddPoint(LowerBound, PlotY, LinePlotLines(1).Groups(1))
-                    KMPlotHelpers.AddPoint(LowerBound, PlotY, LinePlotLines(2).Groups(1))
+                    KMPlotHelpers.AddDataPoint(LowerBound, PlotY, LinePlotLines(1).Groups(1))
+                    KMPlotHelpers.AddDataPoint(LowerBound, PlotY, LinePlotLines(2).Groups(1))
                 End If
             Next
 
@@ -185,7 +185,7 @@ Partial Public NotInheritable Class ARIMA11
 
             ' One point per lag from 1 to MaxLag, with the lag number as the x value.
             For ColumnIndex2 = 1 To MaxLag
-                Call KMPlotHelpers.AddPoint(ColumnIndex2, LagWeights(ColumnIndex2), LinePlotLines(1).Groups(1))
+                Call KMPlotHelpers.AddDataPoint(ColumnIndex2, LagWeights(ColumnIndex2), LinePlotLines(1).Groups(1))
             Next
 
             GraphData.M = StringTable2.GetText(13672)

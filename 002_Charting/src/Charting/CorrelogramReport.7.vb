@@ -221,8 +221,8 @@ Partial Friend NotInheritable Class CorrelogramReport
                 ' Values exactly equal to -1.7E+308 are skipped, so they never become plot points
                 ' and do not appear on either line.
                 If Spacing <> -1.7E+308 Then
-                    KMPlotHelpers.AddPoint(Thickness, Spacing, PlotData(1).Groups(1))
-                    KMPlotHelpers.AddPoint(Thickness, Spacing, PlotData(2).Groups(1))
+                    KMPlotHelpers.AddDataPoint(Thickness, Spacing, PlotData(1).Groups(1))
+                    KMPlotHelpers.AddDataPoint(Thickness, Spacing, PlotData(2).Groups(1))
 
                 End If
             Next
@@ -272,7 +272,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 
             'Graph 2
             For LastIndex = 1 To MaxLag
-                KMPlotHelpers.AddPoint(LastIndex, Correlations(LastIndex), PlotData(1).Groups(1))
+                KMPlotHelpers.AddDataPoint(LastIndex, Correlations(LastIndex), PlotData(1).Groups(1))
             Next
 
             LabelSub.M = "Surface Texture"
