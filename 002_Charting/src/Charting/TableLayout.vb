@@ -1,5 +1,5 @@
 Namespace Charting
-Module TableLayout
+Partial Module TableLayout
     Friend Sub ResolveTableContents(kind As BRAVATRO.Enums.ParamKind, vars() As PlotData.VariableInfo, ByRef opt As ResultTypes.ReportOptions)
         'Returns info for data table display
         Dim NVars As Integer = 0
