@@ -7,10 +7,10 @@ Partial Public NotInheritable Class Prop2Inference2014
 
         _options.N1 = CInt(_cellRows(210).Values(0))
         _options.N2 = CInt(_cellRows(211).Values(0))
-        _options.X2Input = CInt(_cellRows(212).Values(0))
-        _options.Y2Input = CInt(_cellRows(214).Values(0))
-        _options.Y1Input = CInt(_cellRows(215).Values(0))
-        _options.X1Input = CInt(_cellRows(216).Values(0))
+        _options.InputValues.X2 = CInt(_cellRows(212).Values(0))
+        _options.InputValues.Y2 = CInt(_cellRows(214).Values(0))
+        _options.InputValues.Y1 = CInt(_cellRows(215).Values(0))
+        _options.InputValues.X1 = CInt(_cellRows(216).Values(0))
         _options.StartRow = CInt(_cellRows(398).Values(0))
         _options.SampleCol = CInt(_cellRows(399).Values(0))
         _options.VariableCol = CInt(_cellRows(400).Values(0))
@@ -58,6 +58,11 @@ Partial Public NotInheritable Class Prop2Inference2014
         _options.Table.Measure22 = _options.Y2
         _options.Table.Measure23 = _options.X2
         _options.Table.Measure24 = _options.Y1
+        ' ReportWriter3.ComputeTableStatistics reads the same table as A1, A2 (group 1), B1, B2.
+        _options.A1 = _options.X1
+        _options.A2 = _options.Y2
+        _options.B1 = _options.X2
+        _options.B2 = _options.Y1
         ' These three receive the unadjusted InputValues, not the zero-adjusted Table counts.
         _options.Pconf.T = TableOfCounts(_options.InputValues)
         _options.Pval.T = TableOfCounts(_options.InputValues)
@@ -80,9 +85,15 @@ Partial Public NotInheritable Class Prop2Inference2014
 
         ' Cell 5 holds a confidence percentage, so 95 gives Alpha 0.05.
         _options.Alpha = 1 - MathHelper.ReadDouble(_cellRows(5).Values(0)) / 100
+        _options.Options.Alpha = _options.Alpha
 
         ' The bootstrap stores the confidence level itself, so 95 gives 0.95.
         _bootOptions.Alpha(1) = 1 - _options.Alpha
+
+        ' The records of the hypothesis tests HypothesisTests.FillHypothesisResults fills (tests 1
+        ' to 96); no other step allocates them.
+        ReDim _options.Hypotheses(96)
+        _options.HypothesisCount = 96
 
         'Calculate other statistics
         _options.Ptest.Alpha = _options.Alpha

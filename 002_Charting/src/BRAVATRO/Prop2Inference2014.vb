@@ -57,6 +57,7 @@ Partial Public NotInheritable Class Prop2Inference2014
     Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         _cellRows = Records
         _panel = Frm
+        _reportKind = ProcIdNum
         ConfigureCrossTab()
         BuildReport2()
     End Sub
