@@ -155,9 +155,8 @@ Partial Module CalendarState
             SharedState.OutputFormCount = 5
             ' ReDim without Preserve discards any earlier output forms and creates indices 0 to 5.
             ReDim SharedState.OutputForms(SharedState.OutputFormCount)
-            ' This value is converted directly to Integer instead of going through Val, so the
-            ' stored entry must be a whole number.
-            Dim recentCount As Integer = IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(13310), ResourceStrings.GetString(302042), ResourceStrings.GetString(1976), 500)
+            ' Read through Val like the other counts, so a missing entry (its default) gives 0.
+            Dim recentCount As Integer = Val(IniFile.ReadValue(IniFile.IniSections.General, ResourceStrings.GetString(13310), ResourceStrings.GetString(302042), ResourceStrings.GetString(1976), 500))
             ' A new collection replaces any list from an earlier load, so entries are never added
             ' twice.
             SharedState.RecentFiles = New System.Collections.Specialized.StringCollection
