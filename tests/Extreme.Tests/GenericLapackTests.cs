@@ -138,5 +138,50 @@ namespace Extreme.Tests
                     Assert.Equal(1.0, b[i, 0], 10);
             }
         }
+
+        [Fact]
+        public void TridiagonalEigenvectorsInAComplexMatrix()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // T = [2 1 0; 1 2 1; 0 1 2] has the eigenvalues 2 - sqrt(2), 2, 2 + sqrt(2) (in
+            // increasing order); the first eigenvector is (1, -sqrt(2), 1) / 2 up to its sign.
+            var d = new Array1D<double>(new double[] { 2, 2, 2 });
+            var e = new Array1D<double>(new double[] { 1, 1 });
+            var z = new Array2D<C>(3, 3);
+            BO<double>.V('I', 3, d, e, z, new Array1D<double>(6), out int info);
+            Assert.Equal(0, info);
+            Assert.Equal(2 - System.Math.Sqrt(2), d[0], 12);
+            Assert.Equal(2.0, d[1], 12);
+            Assert.Equal(2 + System.Math.Sqrt(2), d[2], 12);
+            Assert.Equal(0.5, System.Math.Abs(z[0, 0].Re), 12);
+            Assert.Equal(System.Math.Sqrt(0.5), System.Math.Abs(z[1, 0].Re), 12);
+            Assert.True(z[0, 0].Re * z[1, 0].Re < 0);
+            Assert.Equal(0.0, z[1, 0].Im, 12);
+        }
+
+        [Fact]
+        public void SecularEquationRootsLieBetweenThePoles()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // The roots of 1 + rho * sum(z(j)^2 / (d(j) - x)) = 0 for d = (0, 1, 2), z = (1, 1, 1) /
+            // sqrt(3), rho = 1: one in each of (0, 1), (1, 2) and (2, 3), and they sum to the
+            // trace of diag(d) + rho z z', 3 + 1 = 4.
+            var d = new Array1D<double>(new double[] { 0, 1, 2 });
+            double c = 1 / System.Math.Sqrt(3);
+            var z = new Array1D<double>(new[] { c, c, c });
+            double sum = 0;
+            for (int i = 1; i <= 3; i++)
+            {
+                BO<double>.O(3, i, d, z, new Array1D<double>(3), 1.0, out double root, out int info);
+                Assert.Equal(0, info);
+                Assert.True(root > i - 1 && root < i);
+                double f = 1.0;
+                for (int j = 0; j < 3; j++)
+                    f += z[j] * z[j] / (d[j] - root);
+                Assert.Equal(0.0, f, 10);
+                sum += root;
+            }
+            Assert.Equal(4.0, sum, 12);
+        }
     }
 }
