@@ -183,5 +183,43 @@ namespace Extreme.Tests
             }
             Assert.Equal(4.0, sum, 12);
         }
+
+        [Fact]
+        public void SymmetricEigenvaluesByDivideAndConquer()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // tridiag(1, 2, 1) of order 30 has the eigenvalues 2 + 2 cos(k pi / 31), k = 1..30,
+            // and eigenvector k has the entries sin(i k pi / 31) up to scale. Order 30 is above the
+            // block size 25 of the divide and conquer, so the halves are merged.
+            const int n = 30;
+            var a = new Array2D<double>(n, n);
+            for (int i = 0; i < n; i++)
+            {
+                a[i, i] = 2;
+                if (i > 0) a[i, i - 1] = a[i - 1, i] = 1;
+            }
+            var w = new Array1D<double>(n);
+            int lwork = 1 + 6 * n + 2 * n * n, liwork = 3 + 5 * n;
+            BO<double>.O('V', MatrixTriangle.Lower, n, a, w, new Array1D<double>(lwork), lwork, new Array1D<int>(liwork), liwork, out int info);
+            Assert.Equal(0, info);
+            for (int k = 1; k <= n; k++)
+                Assert.Equal(2 + 2 * System.Math.Cos((n + 1 - k) * System.Math.PI / (n + 1)), w[k - 1], 12);
+            // The first eigenvector (smallest eigenvalue, k = 30): entries in the ratio sin(30 i pi / 31).
+            double ratio = a[1, 0] / a[0, 0];
+            Assert.Equal(System.Math.Sin(2 * 30 * System.Math.PI / 31) / System.Math.Sin(30 * System.Math.PI / 31), ratio, 10);
+        }
+
+        [Fact]
+        public void SymmetricIndefiniteConditionOfADiagonalMatrix()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // A = diag(2, -4, 1): |A|_1 = 4 and |inv(A)|_1 = 1, so rcond = 1/4.
+            var a = new Array2D<double>(new double[] { 2, 0, 0, 0, -4, 0, 0, 0, 1 }, 0, 3);
+            var ipiv = new Array1D<int>(3);
+            BO<double>.O(MatrixTriangle.Upper, 3, a, ipiv, new Array1D<double>(3 * 64), 3 * 64, out int info);
+            BO<double>.O(MatrixTriangle.Upper, 3, a, ipiv, 4.0, out double rcond, new Array1D<double>(6), new Array1D<int>(3), out info);
+            Assert.Equal(0, info);
+            Assert.Equal(0.25, rcond, 12);
+        }
     }
 }
