@@ -221,5 +221,35 @@ namespace Extreme.Tests
             Assert.Equal(0, info);
             Assert.Equal(0.25, rcond, 12);
         }
+
+        [Fact]
+        public void ComplexDivideAndConquerKeepsTheReductionMatrix()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // tridiag(1, 2, 1) of order 30 with the unitary Q = diag(i^r) of a reduction given on
+            // entry (compz 'V'): the eigenvalues are 2 + 2 cos(k pi / 31), and the vectors come back
+            // as Q times the real ones, so row 1 over row 0 of the first is i sin(60 pi/31) / sin(30 pi/31).
+            const int n = 30;
+            var d = new Array1D<double>(n);
+            var e = new Array1D<double>(n - 1);
+            var q = new Array2D<C>(n, n);
+            C phase = 1;
+            for (int r = 0; r < n; r++)
+            {
+                d[r] = 2;
+                if (r < n - 1) e[r] = 1;
+                q[r, r] = phase;
+                phase = phase * I;
+            }
+            int lwork = n * n, lrwork = 3 * n + 2 * n * 5 + 4 * n * n + 1, liwork = 6 * n + 5 * n * 5 + 6;
+            BO<double>.O('V', n, d, e, q, new Array1D<C>(lwork), lwork, new Array1D<double>(lrwork), lrwork,
+                new Array1D<int>(liwork), liwork, out int info);
+            Assert.Equal(0, info);
+            for (int k = 1; k <= n; k++)
+                Assert.Equal(2 + 2 * System.Math.Cos((n + 1 - k) * System.Math.PI / (n + 1)), d[k - 1], 12);
+            C ratio = q[1, 0] / q[0, 0];
+            Assert.Equal(0.0, ratio.Re, 10);
+            Assert.Equal(System.Math.Sin(60 * System.Math.PI / 31) / System.Math.Sin(30 * System.Math.PI / 31), ratio.Im, 10);
+        }
     }
 }
