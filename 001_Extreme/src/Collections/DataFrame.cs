@@ -7,7 +7,6 @@ using System.ComponentModel;
 using Extreme.Mathematics.LinearAlgebra;
 using System.Runtime.CompilerServices;
 using Extreme.Statistics;
-using Extreme.Mathematics.Generic.Statistics;
 using Extreme.Mathematics.Generic;
 using Extreme.Mathematics.Generic.LinearAlgebra;
 
@@ -31,7 +30,7 @@ namespace Extreme.Collections {
 		internal DataFrame(IEnumerable<IVector> columns, IEnumerable<C> columnIndex) {
 			// The column keys are wrapped as given. The second argument is false here, while the
 			// dictionary constructor passes true.
-			this.columnIndex = new ObjectIndex2Index<C>(columnIndex, false);
+			this.columnIndex = Index.Create<C>(columnIndex, false);
 			// Materialized once so that columns can be replaced by position after the union is
 			// computed. The loop below still enumerates the original sequence.
 			var columnArray = columns.ToArray();
@@ -148,7 +147,7 @@ namespace Extreme.Collections {
 			if (columnIndex == null) {
 				// The second argument is true here, while the column-list constructor passes
 				// false.
-				columnIndex = new ObjectIndex2Index<C>(values.Keys, true);
+				columnIndex = Index.Create<C>(values.Keys, true);
 			}
 			this.columnIndex = columnIndex;
 
@@ -873,7 +872,7 @@ namespace Extreme.Collections {
 			var matrix = currentData.ToMatrix<T>();
 			// The row and column indexes are attached as labels, so the matrix keeps the frame's
 			// keys.
-			matrix.SetDimensionLabels(rowIndex, columnIndex);
+			matrix.YF(rowIndex, columnIndex);
 			return matrix;
 		}
 
@@ -1051,7 +1050,7 @@ namespace Extreme.Collections {
 			// The rows are the union of both row indexes under joinType. LeftHeader and
 			// RightHeader map each result row to its position in each input.
 			var join = Index.Union(this.rowIndex, other.rowIndex, joinType);
-			var newRowIndex = join.Left;
+			var newRowIndex = join.Index;
 
 			// Keys shared by both frames are renamed on each side with the matching modifier, so
 			// an overlapping key such as "x" could become, say, "x_l" and "x_r". Keys found in
@@ -1074,10 +1073,10 @@ namespace Extreme.Collections {
 			var newColumnValues = new IVector[newColumnIndex.Length];
 			for (int i = 0; i < columnIndex.Length; ++i) {
 				// Each column is reordered through the header for its side.
-				newColumnValues[i] = currentData[i].GetValues(join.LeftHeader);
+				newColumnValues[i] = currentData[i].GetValues(join.LeftMap);
 			}
 			for (int i = 0; i < other.columnIndex.Length; ++i) {
-				newColumnValues[i + columnIndex.Length] = other.currentData[i].GetValues(join.RightHeader);
+				newColumnValues[i + columnIndex.Length] = other.currentData[i].GetValues(join.RightMap);
 			}
 
 			return new DataFrame<R, C>(newColumnValues, newRowIndex, newColumnIndex);
@@ -1337,13 +1336,13 @@ namespace Extreme.Collections {
 				var offsetLine = RowCount - options.TailRows;
 				// The head block is written starting just below the header rows. The returned
 				// width counts in the column's width.
-				int headWidth = SummarizeWorker.SummarizeColumnInto(
+				int headWidth = VectorFormatting.FormatValues(
 					currentData[i], rawData.ColumnFrom(rowHeaderLength, i + rowIndexDepth), 0, numberOfHeadRows,
 					roundingFormat, numberFormatProvider);
 				width = Math.Max(width, headWidth);
 				if (elideLines) {
 					// The tail block starts one line below the ".." line.
-					headWidth = SummarizeWorker.SummarizeColumnInto(
+					headWidth = VectorFormatting.FormatValues(
 						currentData[i], rawData.ColumnFrom(numberOfHeadRows + 1 + rowHeaderLength, i + rowIndexDepth), offsetLine, options.TailRows,
 						roundingFormat, numberFormatProvider);
 					width = Math.Max(width, headWidth);
@@ -1394,7 +1393,7 @@ namespace Extreme.Collections {
 		public IGrouping GroupBy<R1>(IList<R1> keys) {
 			// keys are paired with the rows by position, so they are expected to have length
 			// RowCount.
-			var grouping = new DoubleObjectIndex<R1, R>(keys, this.rowIndex);
+			var grouping = new IndexerTier2<R1, R>(keys, this.rowIndex);
 			return Grouping.Create<R1, R>(grouping, false);
 		}
 
@@ -1417,7 +1416,7 @@ namespace Extreme.Collections {
 			if (index1 < 0) throw new KeyNotFoundException();
 			var index2 = columnIndex.Lookup(column2Key);
 			if (index2 < 0) throw new KeyNotFoundException();
-			var grouping = new TripleObjectIndex<R1, R2, R>
+			var grouping = new IndexerTier3<R1, R2, R>
 				(currentData[index1].As<R1>(), currentData[index2].As<R2>(), this.rowIndex);
 			// Groups by the pair of values; the existing row key is the third component.
 			return Grouping.Create<R1, R2, R>(grouping, false);
@@ -1450,7 +1449,7 @@ namespace Extreme.Collections {
 			int[] indexes;
 			// The new key pairs each grouping value with the old row key, and indexes gives the
 			// row order that goes with it.
-			var newIndex = DoubleObjectIndex<R1, R>.Create
+			var newIndex = IndexerTier2<R1, R>.Create
 				(currentData[index].As<R1>(), this.rowIndex, out indexes);
 			return ReindexRows<Tuple<R1, R>>(newIndex, indexes);
 		}
@@ -1471,7 +1470,7 @@ namespace Extreme.Collections {
 			int[] indexes;
 			// Both keys are looked up before either is checked, so the error does not say which
 			// key was missing.
-			var newIndex = DoubleObjectIndex<R1, R2>.Create
+			var newIndex = IndexerTier2<R1, R2>.Create
 				(currentData[index1].As<R1>(), currentData[index2].As<R2>(), out indexes);
 			return ReindexRows<Tuple<R1, R2>>(newIndex, indexes);
 		}
@@ -1484,21 +1483,21 @@ namespace Extreme.Collections {
 			if (index2 < 0) throw new KeyNotFoundException();
 			if (index3 < 0) throw new KeyNotFoundException();
 			int[] indexes;
-			var newIndex = TripleObjectIndex<R1, R2, R3>.Create
+			var newIndex = IndexerTier3<R1, R2, R3>.Create
 				(currentData[index1].As<R1>(), currentData[index2].As<R2>(), currentData[index3].As<R3>(), out indexes);
 			return ReindexRows<Tuple<R1, R2, R3>>(newIndex, indexes);
 		}
 
 		public Vector<U> Aggregate<T, U>(Func<Vector<T>, U> aggregator) {
-			return Aggregate<U>(new AggregatorGroup<U>.VectorBased<T>(aggregator));
+			return Aggregate<U>(new AggregatorGroup<U>.FunctionAggregatorGroup<T>(aggregator));
 		}
 
 		public DataFrame<string, C> Aggregate<T, U, V>
 				(Func<Vector<T>, V> aggregator1,
 				Func<Vector<U>, V> aggregator2) {
 			return Aggregate(new AggregatorGroup<V>[] {
-				new AggregatorGroup<V>.VectorBased<T>(aggregator1),
-				new AggregatorGroup<V>.VectorBased<U>(aggregator2)
+				new AggregatorGroup<V>.FunctionAggregatorGroup<T>(aggregator1),
+				new AggregatorGroup<V>.FunctionAggregatorGroup<U>(aggregator2)
 			});
 		}
 
@@ -1507,9 +1506,9 @@ namespace Extreme.Collections {
 				Func<Vector<U>, W> aggregator2,
 				Func<Vector<V>, W> aggregator3) {
 			return Aggregate(new AggregatorGroup<W>[] {
-				new AggregatorGroup<W>.VectorBased<T>(aggregator1),
-				new AggregatorGroup<W>.VectorBased<U>(aggregator2),
-				new AggregatorGroup<W>.VectorBased<V>(aggregator3)
+				new AggregatorGroup<W>.FunctionAggregatorGroup<T>(aggregator1),
+				new AggregatorGroup<W>.FunctionAggregatorGroup<U>(aggregator2),
+				new AggregatorGroup<W>.FunctionAggregatorGroup<V>(aggregator3)
 			});
 		}
 
@@ -1521,7 +1520,7 @@ namespace Extreme.Collections {
 				(C groupingColumn, Func<Vector<T>, U> aggregator) {
 			ArgumentCheck.NotNull(aggregator, "aggregator");
 			return AggregateBy<R1, U>(groupingColumn,
-				new AggregatorGroup<U>.VectorBased<T>(aggregator));
+				new AggregatorGroup<U>.FunctionAggregatorGroup<T>(aggregator));
 		}
 
 		public DataFrame<R1, C> AggregateBy<R1, T>
@@ -1645,8 +1644,8 @@ namespace Extreme.Collections {
 				}
 			}
 			// Nest pairs each column key with every aggregator name. The cast assumes Nest returns
-			// a DoubleObjectIndex.
-			var newColumnIndex = (DoubleObjectIndex<C, string>)this.columnIndex.Nest
+			// an IndexerTier2.
+			var newColumnIndex = (IndexerTier2<C, string>)this.columnIndex.Nest
 				(Index.Create(ArrayUtilities.ConvertAll(aggregators, (a) => a.Name)));
 			return new DataFrame<R1, Tuple<C, string>>(columns.Values,
 				grouping.Index as Index<R1>, newColumnIndex);
@@ -1997,7 +1996,7 @@ namespace Extreme.Collections {
 					throw new ArgumentOutOfRangeException("index");
 
 				// Reads the row straight from the matrix and converts it to U.
-				return backingMatrix.GetRow(index).Cast<U>();
+				return backingMatrix.GetRow(index).As<U>();
 			}
 		}
 		#endregion Helper classes

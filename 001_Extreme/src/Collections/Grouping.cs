@@ -8,7 +8,7 @@ namespace Extreme.Collections
     /// <summary>
     /// Creates groupings.
     /// </summary>
-    public static class Grouping
+    public static partial class Grouping
     {
         /// <summary>
         /// Groups the positions of a list by their key: one group for each different key, in

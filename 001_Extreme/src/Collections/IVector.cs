@@ -39,5 +39,35 @@ namespace Extreme.Collections
         /// (inclusive), every <paramref name="stride"/>th one.
         /// </summary>
         IVector GetValues(int startIndex, int endIndex, int stride);
+
+        /// <summary>
+        /// The elements at the specified positions, in that order; a negative position gives a
+        /// missing value.
+        /// </summary>
+        IVector GetValues(int[] indexes);
+
+        /// <summary>
+        /// The vector with <paramref name="count"/> missing values added at the end, or at the
+        /// start when <paramref name="atStart"/> is <c>true</c>.
+        /// </summary>
+        IVector AppendMissingValues(int count, bool atStart);
+
+        /// <summary>The elements followed by the elements of <paramref name="other"/>.</summary>
+        IVector Append(IVector other);
+
+        /// <summary>
+        /// A copy with each missing value replaced by the nearest value before it
+        /// (<see cref="Direction.Forward"/>) or after it; at most <paramref name="limit"/> are replaced.
+        /// </summary>
+        IVector FillMissingValues(Direction direction, int limit);
+
+        /// <summary>
+        /// Returns the permutation that puts the elements in the specified order: element i of the
+        /// permutation is the position of the element that comes i-th.
+        /// </summary>
+        Mathematics.Permutation Sort(Statistics.SortOrder sortOrder);
+
+        /// <summary>The elements as levels of a categorical scale.</summary>
+        ICategoricalVector AsCategorical();
     }
 }

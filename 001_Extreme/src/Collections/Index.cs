@@ -10,7 +10,7 @@ namespace Extreme.Collections
     /// <summary>
     ///   Provides methods for indexing data collections.
     /// </summary>
-    public static class Index
+    public static partial class Index
     {
         /// <summary>
         ///   Creates a default 64-bit integer <see cref="Index{Int64}"/>.

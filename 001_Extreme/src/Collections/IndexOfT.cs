@@ -11,7 +11,7 @@ namespace Extreme.Collections
     /// unique keys that can be looked up by value.
     /// </summary>
     /// <typeparam name="T">The type of the keys.</typeparam>
-    public abstract class Index<T> : IIndex, IList<T>
+    public abstract partial class Index<T> : IIndex, IList<T>
     {
         private readonly int length;
 

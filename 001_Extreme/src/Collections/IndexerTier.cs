@@ -6,7 +6,7 @@ namespace Extreme.Collections
     /// <summary>
     /// A two-level index: its keys are the pairs (level1[i], level2[i]).
     /// </summary>
-    internal sealed class IndexerTier2<T1, T2> : Index<Tuple<T1, T2>>
+    internal sealed partial class IndexerTier2<T1, T2> : Index<Tuple<T1, T2>>
     {
         private readonly Index<Tuple<T1, T2>> keys;
 
@@ -49,7 +49,7 @@ namespace Extreme.Collections
     /// <summary>
     /// A three-level index: its keys are the triples (level1[i], level2[i], level3[i]).
     /// </summary>
-    internal sealed class IndexerTier3<T1, T2, T3> : Index<Tuple<T1, T2, T3>>
+    internal sealed partial class IndexerTier3<T1, T2, T3> : Index<Tuple<T1, T2, T3>>
     {
         private readonly Index<Tuple<T1, T2, T3>> keys;
 
@@ -88,7 +88,7 @@ namespace Extreme.Collections
         }
     }
 
-    internal static class IndexerTier
+    internal static partial class IndexerTier
     {
         public static R[] Zip<T1, T2, R>(IList<T1> level1, IList<T2> level2, Func<T1, T2, R> f)
         {

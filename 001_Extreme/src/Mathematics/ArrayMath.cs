@@ -105,6 +105,13 @@ public static class ArrayMath
         return result;
     }
 
+    public static int Sum(this int[] array) {
+        int result = 0;
+        foreach (int i in array)
+            result += i;
+        return result;
+    }
+
     public static double Sum(this double[] array, int startIndex, int Length) {
         if (ReferenceEquals(array, null))
             throw new ArgumentNullException("array");

@@ -8,6 +8,7 @@ namespace Extreme.Mathematics
     public static class NumericsConfiguration
     {
         private static Random defaultRandomNumberGenerator = new Random();
+        private static SummaryOptions summaryOptions = new SummaryOptions();
 
         /// <summary>Gets or sets the random number generator used where none is given.</summary>
         public static Random DefaultRandomNumberGenerator
@@ -18,6 +19,18 @@ namespace Extreme.Mathematics
                 if (value == null)
                     throw new ArgumentNullException("value");
                 defaultRandomNumberGenerator = value;
+            }
+        }
+
+        /// <summary>Gets or sets how text summaries are laid out where no options are given.</summary>
+        public static SummaryOptions SummaryOptions
+        {
+            get { return summaryOptions; }
+            set
+            {
+                if (value == null)
+                    throw new ArgumentNullException("value");
+                summaryOptions = value;
             }
         }
     }

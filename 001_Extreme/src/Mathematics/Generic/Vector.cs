@@ -338,11 +338,29 @@ namespace Extreme.Mathematics.Generic
         }
 
         /// <summary>
-        /// Gets whether the element at the index is missing (NaN for floating-point types).
+        /// Gets whether the element at the index is missing (NaN for floating-point types; for
+        /// element types without arithmetic, such as text or dates, the type's missing value).
         /// </summary>
         public bool IsMissing(int index)
         {
-            return Operations<T>.IsNaN(GetValue(index));
+            if (hasArithmetic)
+                return Operations<T>.IsNaN(GetValue(index));
+            return ElementType<T>.HasMissingValueRepresentation
+                && ElementType<T>.EqualityComparer.Equals(GetValue(index), ElementType<T>.MissingValue);
+        }
+
+        private static readonly bool hasArithmetic = HasArithmetic();
+
+        private static bool HasArithmetic()
+        {
+            try
+            {
+                return TypeAssociationRegistry.GetInstance(typeof(T), "Arithmetic") != null;
+            }
+            catch (NotSupportedException)
+            {
+                return false;
+            }
         }
 
         public virtual bool IsElementWritable(int index)

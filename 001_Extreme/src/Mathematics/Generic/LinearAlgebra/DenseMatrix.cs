@@ -149,6 +149,17 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         }
 
         /// <summary>
+        /// The elements in one vector, column after column; it shares the storage when the
+        /// columns lie one after the other in it.
+        /// </summary>
+        public override Vector<T> ReshapeAsVector()
+        {
+            if (elementOrder != MatrixElementOrder.ColumnMajor || storage.LeadingDimension != RowCount)
+                return base.ReshapeAsVector();
+            return Vector<T>.Create(RowCount * ColumnCount, storage.Values, storage.Offset, 1);
+        }
+
+        /// <summary>
         /// A view of a column, or part of it, that shares the storage.
         /// </summary>
         public override Vector<T> GetColumn(int column, int startRow, int endRow, int rowStride, Intent intent)

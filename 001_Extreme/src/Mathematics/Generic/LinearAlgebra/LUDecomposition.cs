@@ -248,7 +248,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
       if (!overwrite)
         vector = vector.ToDenseVector();
 
-      RowPermutation.Apply(vector);
+      RowPermutation.Apply((IPermutable)vector);
       return vector;
     }
 

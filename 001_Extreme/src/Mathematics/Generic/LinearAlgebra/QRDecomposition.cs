@@ -434,7 +434,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 result = TrimmedUpperTriangularFactor.SolveInto(operation, result, result);
                 // Brings the unknowns back from pivoted column order to the order of the original
                 // matrix columns.
-                columnPermutation.ApplyInverse(result);
+                columnPermutation.ApplyInverse((IPermutable)result);
                 return result;
             }
             else
@@ -442,7 +442,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 // The transposed system reverses the factor order: permute, then solve with R,
                 // then with Q. The copy keeps the caller's right-hand side unchanged.
                 result = rightHandSide.CopyToOrClone(result, CloningMethod.AllElementsWritable);
-                columnPermutation.Apply(result);
+                columnPermutation.Apply((IPermutable)result);
                 // The solve works in place on result; the value returned here is not needed.
                 Vector<T> R = TrimmedUpperTriangularFactor.SolveInto(operation, result, result);
                 return OrthogonalFactor.SolveInto(operation, result, result);
@@ -653,7 +653,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // entries hold the residual components and are dropped.
             result = TrimmedUpperTriangularFactor.Solve(
                 (DenseVector<T>)result.GetSubvector(0, BaseMatrix.ColumnCount - 1), true).AsDenseVector();
-            columnPermutation.ApplyInverse(result);
+            columnPermutation.ApplyInverse((IPermutable)result);
             return result;
         }
 

@@ -1,0 +1,11 @@
+namespace Extreme.Collections
+{
+    /// <summary>
+    /// Settings shared by all data frames.
+    /// </summary>
+    public static class DataFrame
+    {
+        /// <summary>Gets or sets the text shown for a missing value.</summary>
+        public static string DefaultMissingValueLabel { get; set; } = "NA";
+    }
+}
