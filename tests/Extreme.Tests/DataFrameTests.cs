@@ -34,5 +34,27 @@ namespace Extreme.Tests
             Assert.Equal(100.0 / 3, y[0], 12);
             Assert.Equal(30.0, y[1], 12);
         }
+    
+
+        [Fact]
+        public void ColumnsWithDifferentRowKeysAreAlignedOnTheirUnion()
+        {
+            // x and w on keys {1, 2}, y on keys {2, 3}: the rows are the union {1, 2, 3}, and each
+            // column is missing where its own keys lack the row.
+            var keys12 = Index.Create(new long[] { 1, 2 });
+            var x = Vector<double>.Create<long>(new[] { 10.0, 20.0 }, keys12);
+            var y = Vector<double>.Create<long>(new[] { 200.0, 300.0 }, Index.Create(new long[] { 2, 3 }));
+            var w = Vector<double>.Create<long>(new[] { 1.0, 2.0 }, keys12);
+            var frame = new DataFrame<long, string>(new IVector[] { x, y, w }, new[] { "x", "y", "w" });
+            Assert.Equal(new long[] { 1, 2, 3 }, frame.RowIndex);
+            var fy = frame.GetColumn("y");
+            var fw = frame.GetColumn("w");
+            Assert.True(double.IsNaN(fy[0]));
+            Assert.Equal(200.0, fy[1]);
+            Assert.Equal(300.0, fy[2]);
+            Assert.Equal(1.0, fw[0]);
+            Assert.Equal(2.0, fw[1]);
+            Assert.True(double.IsNaN(fw[2]));
+        }
     }
 }

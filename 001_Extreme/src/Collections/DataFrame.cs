@@ -88,11 +88,13 @@ namespace Extreme.Collections {
 					// In the process, we also find reorderings of indexes that are not in sync.
 					this.rowIndex = Index<R>.Union(refIndices, rowIndicesVerified, out headers);
 
-					// headers is read by column position, so Union has to return one entry per
-					// column in the same order. A null entry means that column already matches the
-					// union and is kept unchanged.
+					// Union returns one entry per index in refIndices, so each column takes the
+					// entry of its own index. A null entry means that column already matches the
+					// union and is kept unchanged, as is a column without an index.
 					for (int i = 0; i < columnArray.Length; ++i) {
-						var header = headers[i];
+						var columnIdx = columnArray[i].Index as Index<R>;
+						if (columnIdx == null) continue;
+						var header = headers[refIndices.IndexOf(columnIdx)];
 						if (header == null) continue;
 
 						columnArray[i] = columnArray[i].GetValues(header);
