@@ -33,7 +33,7 @@ namespace Extreme
             // Columns of another element type cannot be held in the Matrix<T>, so the table
             // changes to a per-column storage and the replacement happens there.
             if (ReferenceEquals(cc, null)) {
-                var impl = new ImplIVector(
+                var impl = new ColumnListStorage(
                     VectorSequences.AsVectors<T>(m.Columns));
                 return impl.SetColumn(column, index);
             }
@@ -63,7 +63,7 @@ namespace Extreme
                 return (Matrix<TResult>)(object)m.Clone();
             DenseMatrix<TResult> result = Matrix<TResult>.Create(m.RowCount, m.ColumnCount);
             for (int iCol = 0; iCol < result.ColumnCount; iCol++)
-                m.Columns[iCol].CastInto<TResult>(result.GetColumn(iCol));
+                m.Columns[iCol].As<TResult>().CopyTo(result.GetColumn(iCol));
             return result;
         }
         public Impl SelectRows(int startIndex, int endIndex, int step)
@@ -101,7 +101,7 @@ namespace Extreme
         }
         public Vector<TResult> GetRow<TResult>(int index)
         {
-            return m.GetRow(index).Cast<TResult>();
+            return m.GetRow(index).As<TResult>();
         }
         public int ColumnCount
         {
@@ -118,7 +118,7 @@ namespace Extreme
             for (int i = 0; i < m.ColumnCount; i++)
                 columns[i] = m.Columns[i];
             columns[columns.Length - 1] = column;
-            return new ImplIVector(columns);
+            return new ColumnListStorage(columns);
         }
         public Impl RemoveColumn(int index)
         {
@@ -142,7 +142,7 @@ namespace Extreme
         }
         public Impl ApplyToVectors(Func<IVector, IVector> f)
         {
-            return new ImplIVector(VectorSequences.AsVectors<T>(m.Columns).Select(f));
+            return new ColumnListStorage(VectorSequences.AsVectors<T>(m.Columns).Select(f));
         }
         public IEnumerator<IVector> GetEnumerator()
         {
@@ -158,7 +158,7 @@ namespace Extreme
                 IVector column = this[i];
                 // Each column is changed in place; names must hold at least ColumnCount entries.
                 column.Index = index;
-                column.Name = new VectorName<TLabel>(names[i]);
+                column.Name = new ObjectAsName<TLabel>(names[i]);
             }
             return this;
         }

@@ -88,7 +88,7 @@ namespace Extreme.Collections
     /// <summary>
     /// Column storage as a list of vectors of any element types. Changes are made in the list.
     /// </summary>
-    internal sealed class ColumnListStorage : ColumnStorage
+    internal sealed class ColumnListStorage : ColumnStorage, Impl
     {
         private readonly List<IVector> columns;
 
@@ -97,7 +97,7 @@ namespace Extreme.Collections
             columns = new List<IVector>();
         }
 
-        private ColumnListStorage(IEnumerable<IVector> columns)
+        public ColumnListStorage(IEnumerable<IVector> columns)
         {
             this.columns = new List<IVector>(columns);
         }
@@ -119,6 +119,12 @@ namespace Extreme.Collections
         }
 
         public override ColumnStorage Insert(IVector column, int index)
+        {
+            columns[index] = column;
+            return this;
+        }
+
+        public Impl SetColumn(IVector column, int index)
         {
             columns[index] = column;
             return this;
