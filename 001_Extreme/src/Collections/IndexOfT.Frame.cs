@@ -112,8 +112,8 @@ namespace Extreme.Collections
         /// absent), or <see langword="null"/> for an index that is the union itself.
         /// </summary>
         /// <param name="indexes">The indexes.</param>
-        /// <param name="verified">Whether the keys were already checked; the union leaves
-        /// repeated keys out either way.</param>
+        /// <param name="verified">What the data frame passes when some of its columns have no
+        /// index; the union of the keys does not depend on it.</param>
         /// <param name="headers">On return, the positions, one array for each index.</param>
         public static Index<T> Union(IList<Index<T>> indexes, bool verified, out List<int[]> headers)
         {
