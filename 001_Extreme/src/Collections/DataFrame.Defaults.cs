@@ -5,7 +5,7 @@ namespace Extreme.Collections
     /// </summary>
     public static class DataFrame
     {
-        /// <summary>Gets or sets the text shown for a missing value.</summary>
-        public static string DefaultMissingValueLabel { get; set; } = "NA";
+        /// <summary>Gets the text shown for a missing value.</summary>
+        public static string DefaultMissingValueLabel { get; } = "NA";
     }
 }

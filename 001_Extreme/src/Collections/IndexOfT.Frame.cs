@@ -54,12 +54,6 @@ namespace Extreme.Collections
             get { return SortOrder != SortOrder.None; }
         }
 
-        /// <summary>Returns whether the key is in the index.</summary>
-        public bool Contains(T key)
-        {
-            return Lookup(key) >= 0;
-        }
-
         /// <summary>Returns a new index without the key at the specified position.</summary>
         public Index<T> RemoveAt(int index)
         {

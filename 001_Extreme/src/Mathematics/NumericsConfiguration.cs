@@ -8,7 +8,7 @@ namespace Extreme.Mathematics
     public static class NumericsConfiguration
     {
         private static Random defaultRandomNumberGenerator = new Random();
-        private static SummaryOptions summaryOptions = new SummaryOptions();
+        private static readonly SummaryOptions summaryOptions = new SummaryOptions();
 
         /// <summary>Gets or sets the random number generator used where none is given.</summary>
         public static Random DefaultRandomNumberGenerator
@@ -22,16 +22,10 @@ namespace Extreme.Mathematics
             }
         }
 
-        /// <summary>Gets or sets how text summaries are laid out where no options are given.</summary>
+        /// <summary>Gets how text summaries are laid out where no options are given.</summary>
         public static SummaryOptions SummaryOptions
         {
             get { return summaryOptions; }
-            set
-            {
-                if (value == null)
-                    throw new ArgumentNullException("value");
-                summaryOptions = value;
-            }
         }
     }
 }
