@@ -189,7 +189,7 @@ namespace Nevron.Chart
     {
         public string Text { get; set; } = "";
         public NTextStyle TextStyle { get; set; } = new NTextStyle();
-        public bool Inflate { get; set; }
+        public NSizeL Inflate { get; set; } = new NSizeL();
     }
     public class NLegend : NContentPanel
     {

@@ -185,7 +185,7 @@ Partial Module AxisBuilder
 		' A hidden background is drawn fully transparent (alpha 0, transparency 100). Transparency
 		' is also passed on separately from the alpha.
 		If plotData.ShowBackgroundFill <> 0 Then
-			fillColor = Color.[FromArgb](ColorMath.TransparencyToAlpha(plotData.BackgroundTransparency), plotData.BackgroundFill.SolidColor)
+			fillColor = Color.[FromArgb](AxisRangeCalculator.TransparencyToAlpha(plotData.BackgroundTransparency), plotData.BackgroundFill.SolidColor)
 			transparency = plotData.BackgroundTransparency
 		Else
 			fillColor = Color.[FromArgb](0, Color.Transparent)

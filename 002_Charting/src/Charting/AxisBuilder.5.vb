@@ -356,35 +356,38 @@ Namespace Charting
 
         End Sub
 
-        ' Sets the projection, including the settings of the projection page.
+        ' Sets the projection, including the settings of the projection page. The settings' fields: Mean the
+        ' rotation, Median the elevation, Minimum the viewer rotation, StdDeviation the perspective angle,
+        ' Maximum the zoom, IsIncluded fit to bounds, DisplayStyle 2-D or 3-D, Skewness, Kurtosis and Total
+        ' the depth, width and height in percent.
         Public Sub ApplyProjection(ByVal scp As ProjectionSettings, ByVal LoadSPl As Boolean, ByRef graph3D1 As NChart)
             'Set the projection
             graph3D1.Projection.SetPredefinedProjection(CType(15, PredefinedProjection))
-            graph3D1.Projection.Rotation = CSng(scp.Rotation)
-            graph3D1.Projection.Elevation = CSng(scp.Elevation)
-            graph3D1.Projection.ViewerRotation = CSng(scp.ViewerRotation)
-            graph3D1.Projection.PerspectiveAngle = CSng(scp.PerspectiveAngle)
-            graph3D1.Projection.Zoom = CSng(scp.Zoom2)
+            graph3D1.Projection.Rotation = CSng(scp.Mean)
+            graph3D1.Projection.Elevation = CSng(scp.Median)
+            graph3D1.Projection.ViewerRotation = CSng(scp.Minimum)
+            graph3D1.Projection.PerspectiveAngle = CSng(scp.StdDeviation)
+            graph3D1.Projection.Zoom = CSng(scp.Maximum)
 
             'This control fills the inner plot bounds along the axes.
-            graph3D1.BoundsMode = If(scp.FitBounds <> _YesNo.Yes, BoundsMode.None, BoundsMode.Fit)
+            graph3D1.BoundsMode = If(scp.IsIncluded <> _YesNo.Yes, BoundsMode.None, BoundsMode.Fit)
 
-            ' This comes after the zoom is set from scp.Zoom2, so fitted bounds in 3D mode
+            ' This comes after the zoom is set from the zoom, so fitted bounds in 3D mode
             ' override the user's zoom with 100.
-            If scp.FitBounds = _YesNo.Yes And scp.DisplayMode = _Display.Show_3D Then
+            If scp.IsIncluded = _YesNo.Yes And scp.DisplayStyle = _Display.Show_3D Then
                 graph3D1.Projection.Zoom = 100
             End If
 
 
             ' Each size is a percentage of 55. For example, 100% gives 55 and 50% gives 27.5.
-            graph3D1.Depth = 55.0F * CSng(scp.DepthPercent / 100)
-            graph3D1.Width = 55.0F * CSng(scp.WidthPercent / 100)
-            graph3D1.Height = 55.0F * CSng(scp.HeightPercent / 100)
+            graph3D1.Depth = 55.0F * CSng(scp.Skewness / 100)
+            graph3D1.Width = 55.0F * CSng(scp.Kurtosis / 100)
+            graph3D1.Height = 55.0F * CSng(scp.Total / 100)
 
 
             ' With LoadSPl set, 3D is always enabled, whatever DisplayMode says.
             If LoadSPl = False Then
-                graph3D1.Enable3D = (scp.DisplayMode = _Display.Show_3D)
+                graph3D1.Enable3D = (scp.DisplayStyle = _Display.Show_3D)
             Else
                 graph3D1.Enable3D = True
             End If

@@ -444,11 +444,11 @@ Partial Module AxisBuilder
 
             StringDataCount = LineParser.ParseFields(StringData, ReportSettings.ListDelimiter, StringDataArray)
 
-            ' With fewer than 5 fields the wall is reset through InitValuesFromAnotherObject with
+            ' With fewer than 5 fields the wall is reset through Make with
             ' No and white, and nothing from the string is kept.
             If StringDataCount < 5 Then
 
-                InitValuesFromAnotherObject(_YesNo.No, Color.White)
+                Make(_YesNo.No, Color.White)
 
                 Exit Sub 'This string does not contain compatible data
             End If

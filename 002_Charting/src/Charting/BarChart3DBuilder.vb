@@ -182,7 +182,7 @@ Namespace Charting
                         Me.Legend.ShowGroups = 1
                         Me.Legend.Active = 1
                 End Select
-                ChartHelpers.MakeAxisArray(4, Axis)
+                ChartHelpers.InitializeAxes(4, Axis)
                 Legend.Reset()
                 Labs.Clear()
                 PD.Reset()
@@ -202,7 +202,7 @@ Namespace Charting
                 Ex.NumPointsPerGroup = 1
                 Ex.YMin = 0
                 Ex.YMax = 100
-                TempNumSyms = StorageHelper.SelectByFactor(NumFactors, 0, 2)
+                TempNumSyms = StorageHelper.SelectByFactorCount(NumFactors, 0, 2)
                 With BarS
                     ' MakeBar must run before the legend and Layout3D settings below, which read
                     ' BarS.BarOrDot.
@@ -233,8 +233,8 @@ Namespace Charting
                 PD.ShowInteriorFill = 1
                 BarS.ShowConnectBetweenMeans = 1
 
-                LineRenderer.MakeBorderedLine(_LineDirection.Vertical, Color.Black, BarS.ConnectBetweenMeans)
-                LineRenderer.MakeBorderedLine(_LineDirection.Vertical, Color.Black, BarS.ConnectWithinMeans)
+                LineRenderer.InitializeLine(_LineDirection.Vertical, Color.Black, BarS.ConnectBetweenMeans)
+                LineRenderer.InitializeLine(_LineDirection.Vertical, Color.Black, BarS.ConnectWithinMeans)
                 If NumFactors = 2 Then
                     BarS.ConnectBetweenMeans.Line.FormatSource = _ObjectFormatSource.Group
                 End If
@@ -274,7 +274,7 @@ Namespace Charting
                 Legend.Frame.Make(_ObjectNumType.One, _LineDirection.Diagonal, 1, Color.Black)
                 Legend.FrameAddEnds.Make(0)
                 Dim TempStr As String = _
-                StorageHelper.SelectByFactor(NumFactors, StringTable2.GetText(531658), StringTable2.GetText(531665))
+                StorageHelper.SelectByFactorCount(NumFactors, StringTable2.GetText(531658), StringTable2.GetText(531665))
                 Legend.Label.SetLabel(1, TempStr)
 
 
@@ -458,7 +458,7 @@ Namespace Charting
                     .MinRefPtStr = ""
                     .Label.SetRefLabel(1, "")
                     .Label.SetJustifiedLayout(AxisBuilder.LabelPosition.YAxisNumbers, AxisBuilder.LabelRotation.Small, _Justification.Right, _Justification.Center)
-                    .Format.Make(0)
+                    .Format.ResetDefaults(0)
                     .Characters = 8
                     .NumRefs = 0
                     ReDim .RefValue(.NumRefs)
@@ -489,7 +489,7 @@ Namespace Charting
                     .MinRefPtStr = ""
                     .Label.SetRefLabel(1, "")
                     .Label.SetJustifiedLayout(AxisBuilder.LabelPosition.XAxisNumbers, AxisBuilder.LabelRotation.Small, _Justification.Right, _Justification.Center)
-                    .Format.Make(0)
+                    .Format.ResetDefaults(0)
                     .Characters = 8
                     .NumRefs = 0
                     ReDim .RefValue(.NumRefs)
@@ -530,7 +530,7 @@ Namespace Charting
                     .MinRefPtStr = ""
                     .Label.SetRefLabel(1, "")
                     .Label.SetJustifiedLayout(AxisBuilder.LabelPosition.ZAxisNumbers, AxisBuilder.LabelRotation.Small, _Justification.Right, _Justification.Center)
-                    .Format.Make(0)
+                    .Format.ResetDefaults(0)
                     .Characters = 8
                     .NumRefs = 0
                     ReDim .RefValue(.NumRefs)
@@ -574,7 +574,7 @@ Namespace Charting
                 FillStrip(1).Make(_YesNo.Yes, Color.Beige)
                 FillStrip(2).Make(_YesNo.No, Color.Beige)
 
-                Layout3D.Setup(BarS.BarOrDot, NumFactors, True)
+                Layout3D.DefaultBar3DandDotsSettings(BarS.BarOrDot, NumFactors, True)
                 BarShape = 0
                 LineShape = 0
             End Sub
@@ -615,8 +615,8 @@ Namespace Charting
                         End If
                     End If
 
-                    LineRenderer.MakeBorderedLine(_LineDirection.Vertical, Color.Black, .Border)
-                    LineRenderer.MakeBorderedLine(_LineDirection.Vertical, Color.Black, .Line)
+                    LineRenderer.InitializeLine(_LineDirection.Vertical, Color.Black, .Border)
+                    LineRenderer.InitializeLine(_LineDirection.Vertical, Color.Black, .Line)
                     .Border.Line.FormatSource = _ObjectFormatSource.Group
                     .Line.Line.FormatSource = _ObjectFormatSource.Group
                     ' One-factor dot charts draw every group in one base colour. Bars and
@@ -624,18 +624,18 @@ Namespace Charting
                     If NumFactors = 1 Then
                         If PlotType = BarChartRenderer.PlotKind.DotOnly Or PlotType = BarChartRenderer.PlotKind.Triplicate Then
 
-                            .FillGroups.Make(_ObjectNumType.Group, _ObjectFormatSource.SingleBase, Color.Yellow, 0)
-                            .SymGroups.Make(0, _ObjectNumType.Group, _ObjectFormatSource.SingleBase, 0, Color.Yellow, 100, 0, 140, 80)
+                            .FillGroups.Initialize(_ObjectNumType.Group, _ObjectFormatSource.SingleBase, Color.Yellow, 0)
+                            .SymGroups.Initialize(0, _ObjectNumType.Group, _ObjectFormatSource.SingleBase, 0, Color.Yellow, 100, 0, 140, 80)
 
                         Else
-                            .FillGroups.Make(_ObjectNumType.Group, _ObjectFormatSource.Multiple, Color.Yellow, 0)
-                            .SymGroups.Make(0, _ObjectNumType.Group, _ObjectFormatSource.Multiple, 0, Color.Red, 100, 0, 140, 80)
+                            .FillGroups.Initialize(_ObjectNumType.Group, _ObjectFormatSource.Multiple, Color.Yellow, 0)
+                            .SymGroups.Initialize(0, _ObjectNumType.Group, _ObjectFormatSource.Multiple, 0, Color.Red, 100, 0, 140, 80)
 
                         End If
                     Else
 
-                        .FillGroups.Make(_ObjectNumType.Group, _ObjectFormatSource.Multiple, Color.Yellow, 0)
-                        .SymGroups.Make(0, _ObjectNumType.Group, _ObjectFormatSource.Multiple, 0, Color.Red, 100, 0, 140, 80)
+                        .FillGroups.Initialize(_ObjectNumType.Group, _ObjectFormatSource.Multiple, Color.Yellow, 0)
+                        .SymGroups.Initialize(0, _ObjectNumType.Group, _ObjectFormatSource.Multiple, 0, Color.Red, 100, 0, 140, 80)
                     End If
                 End With
 
@@ -660,7 +660,7 @@ Namespace Charting
                 End If
                 Cnt = 0
                 ' Containers are rebuilt first so each part parses into fresh storage.
-                ChartHelpers.MakeAxisArray(4, Axis)
+                ChartHelpers.InitializeAxes(4, Axis)
                 Legend.Reset()
                 Labs.Clear()
                 PD.Reset()
@@ -717,12 +717,12 @@ Namespace Charting
 
 
                 ' The legend parse depends on NumFactors, which must already have been read.
-                Cnt2 = StorageHelper.SelectByFactor(NumFactors, 3, 2)
+                Cnt2 = StorageHelper.SelectByFactorCount(NumFactors, 3, 2)
                 Cnt = Cnt + 1
                 Legend.Initialize(Cnt2, TempNumericInString(Cnt), 17)
 
                 Cnt = Cnt + 1
-                PD.LoadFromString(TempNumericInString(Cnt))
+                PD.ParseText(TempNumericInString(Cnt))
 
                 Cnt = Cnt + 1
                 Ex.Parse(TempNumericInString(Cnt))
@@ -735,9 +735,9 @@ Namespace Charting
                 BarS.Active = CInt(ColorConversion.ToDouble2(TempNumericInString(Cnt)))
 
                 Cnt = Cnt + 1
-                BarS.ConnectBetweenMeans.LoadFromString(TempNumericInString(Cnt))
+                BarS.ConnectBetweenMeans.Parse(TempNumericInString(Cnt))
                 Cnt = Cnt + 1
-                BarS.ConnectWithinMeans.LoadFromString(TempNumericInString(Cnt))
+                BarS.ConnectWithinMeans.Parse(TempNumericInString(Cnt))
                 Cnt = Cnt + 1
 
                 BarS.PercentWidth = CInt(ColorConversion.ToDouble2(TempNumericInString(Cnt)))
@@ -763,14 +763,14 @@ Namespace Charting
                 BarS.Stack = CInt(ColorConversion.ToDouble2(TempNumericInString(Cnt)))
 
                 Cnt = Cnt + 1
-                BarS.Border.LoadFromString(TempNumericInString(Cnt))
+                BarS.Border.Parse(TempNumericInString(Cnt))
                 Cnt = Cnt + 1
-                BarS.FillGroups.LoadFromString(TempNumericInString(Cnt))
+                BarS.FillGroups.ParseText(TempNumericInString(Cnt))
                 Cnt = Cnt + 1
-                BarS.Line.LoadFromString(TempNumericInString(Cnt))
+                BarS.Line.Parse(TempNumericInString(Cnt))
 
                 Cnt = Cnt + 1
-                BarS.SymGroups.LoadFromString(TempNumericInString(Cnt))
+                BarS.SymGroups.Deserialize(TempNumericInString(Cnt))
 
                 Cnt = Cnt + 1
                 ' Walls are stored in the order 0, 1, 3, 2, 4, 5.
@@ -857,12 +857,12 @@ Namespace Charting
                 TempStr = TempStr & Delimeter & Labs.Serialize2
 
                 TempStr = TempStr & Delimeter & Legend.ToSerializedString
-                TempStr = TempStr & Delimeter & PD.ToSerializedString
+                TempStr = TempStr & Delimeter & PD.Serialize
                 TempStr = TempStr & Delimeter & Ex.Serialize
                 TempStr = TempStr & Delimeter & BarS.Version.ToString
                 TempStr = TempStr & Delimeter & BarS.Active.ToString
-                TempStr = TempStr & Delimeter & BarS.ConnectBetweenMeans.ToSerializedString
-                TempStr = TempStr & Delimeter & BarS.ConnectWithinMeans.ToSerializedString
+                TempStr = TempStr & Delimeter & BarS.ConnectBetweenMeans.Serialize
+                TempStr = TempStr & Delimeter & BarS.ConnectWithinMeans.Serialize
                 TempStr = TempStr & Delimeter & BarS.PercentWidth.ToString
                 TempStr = TempStr & Delimeter & BarS.ShowBorder.ToString
                 TempStr = TempStr & Delimeter & BarS.ShowConnectBetweenMeans.ToString
@@ -875,11 +875,11 @@ Namespace Charting
                 TempStr = TempStr & Delimeter & BarS.ShowSymbol.ToString
                 TempStr = TempStr & Delimeter & BarS.Stack.ToString
 
-                TempStr = TempStr & Delimeter & BarS.Border.ToSerializedString
-                TempStr = TempStr & Delimeter & BarS.FillGroups.ToSerializedString
-                TempStr = TempStr & Delimeter & BarS.Line.ToSerializedString
+                TempStr = TempStr & Delimeter & BarS.Border.Serialize
+                TempStr = TempStr & Delimeter & BarS.FillGroups.Serialize
+                TempStr = TempStr & Delimeter & BarS.Line.Serialize
 
-                TempStr = TempStr & Delimeter & BarS.SymGroups.ToSerializedString
+                TempStr = TempStr & Delimeter & BarS.SymGroups.Serialize
 
                 TempStr = TempStr & Delimeter & Wall(0).ToSerializedString
                 TempStr = TempStr & Delimeter & Wall(1).ToSerializedString
@@ -1019,9 +1019,9 @@ Namespace Charting
             If FileHelpers.FileExists(E.SPL.MetaFileName) Then
                 FileHelpers.DeleteFile(E.SPL.MetaFileName)
             End If
-            D.PD.Clear()
+            D.PD.Reset()
 
-            LineRenderer.ApplyAxisLabels(D.Axis, E.SPL.Labels)
+            LineRenderer.InitAxisLabels(D.Axis, E.SPL.Labels)
             AxisRangeCalculator.LinkAxes(D.Axis(3), D.Axis(0))
             AxisRangeCalculator.LinkAxes(D.Axis(2), D.Axis(1))
             ChartAxisHelpers.InitAxis(3, D.Axis(3))
@@ -1209,7 +1209,7 @@ Namespace Charting
 
             ' The range checks below read element 1 of the extension line list that this call
             ' prepares.
-            AxisRangeCalculator.AdjustExtensionLine(D.NumExtensionLines, D.ExtensionLines, D.ExtensionLineAddEnds, D.ReferenceValueFrame)
+            AxisRangeCalculator.SetupExtensionLines(D.NumExtensionLines, D.ExtensionLines, D.ExtensionLineAddEnds, D.ReferenceValueFrame)
 
 
             ' With a custom reference value the Y range widens to include it. Example: data 5 to
@@ -1305,15 +1305,15 @@ Namespace Charting
             BoxPlotModule.ComputeAxisScale(D.NumFactors, D.Axis(3), E.SPL, TempGraphics, False)
 
 
-            LineRenderer.FillGridsRange(D.Axis(2), TempGraphics, 0)
-            LineRenderer.FillGridsRange(D.Axis(3), TempGraphics, 0)
-            LineRenderer.FillGridsRange(D.Axis(0), TempGraphics, 0)
-            LineRenderer.FillGridsRange(D.Axis(1), TempGraphics, 0)
+            LineRenderer.FindAxisOrigin(D.Axis(2), TempGraphics, 0)
+            LineRenderer.FindAxisOrigin(D.Axis(3), TempGraphics, 0)
+            LineRenderer.FindAxisOrigin(D.Axis(0), TempGraphics, 0)
+            LineRenderer.FindAxisOrigin(D.Axis(1), TempGraphics, 0)
 
             If D.NumFactors = 2 Then
                 ChartHelpers.ComputeAxisScale(D.Axis(4))
                 BoxPlotModule.ComputeAxisScale(D.NumFactors, D.Axis(4), E.SPL, TempGraphics, True)
-                LineRenderer.FillGridsRange(D.Axis(4), TempGraphics, 0)
+                LineRenderer.FindAxisOrigin(D.Axis(4), TempGraphics, 0)
             End If
 
             ' This must follow ComputeAxisScale, which sets Ref.Minimum and Ref.Maximum. Without a
@@ -1447,13 +1447,13 @@ Namespace Charting
                 Select Case PlotType
                     Case BarChartRenderer.PlotKind.ExtendedBar
                         RichTextHelper.AppendNote(PnlFrm.RichTextBox_Notes, StringTable2.GetText(531410) & GraphSoFar)
-                        Notes(GraphSoFar) = FileHelpers.AbbreviateVariableName(StringTable2.GetText(531455), StringTable2.GetText(531476))
+                        Notes(GraphSoFar) = FileHelpers.MakeMetaFileName(StringTable2.GetText(531455), StringTable2.GetText(531476))
                     Case BarChartRenderer.PlotKind.Triplicate
                         RichTextHelper.AppendNote(PnlFrm.RichTextBox_Notes, StringTable2.GetText(531483) & GraphSoFar)
-                        Notes(GraphSoFar) = FileHelpers.AbbreviateVariableName(StringTable2.GetText(531558), StringTable2.GetText(531476))
+                        Notes(GraphSoFar) = FileHelpers.MakeMetaFileName(StringTable2.GetText(531558), StringTable2.GetText(531476))
                     Case BarChartRenderer.PlotKind.DotOnly
                         RichTextHelper.AppendNote(PnlFrm.RichTextBox_Notes, StringTable2.GetText(531585) & GraphSoFar)
-                        Notes(GraphSoFar) = FileHelpers.AbbreviateVariableName(StringTable2.GetText(531630), StringTable2.GetText(531476))
+                        Notes(GraphSoFar) = FileHelpers.MakeMetaFileName(StringTable2.GetText(531630), StringTable2.GetText(531476))
                 End Select
 
                 BoxPlot1.SPL.EditInteractive = EditOpt
@@ -1468,16 +1468,16 @@ Namespace Charting
                         ' the dialog was not aborted.
                         With AppContext.ChartFormFactory.ChartEditorDialog
                             .Formtype = Plot3DType
-                            .BarChart3DStructureD.PlotType = PlotType
+                            .Plot.PlotType = PlotType
 
-                            .BarChart3DInStructureE.SPL = BoxPlot1.SPL.Clone
-                            .BarChart3DInStructureE.InString = NotesString
-                            .BarChart3DInStructureE.XYData = CType(BoxPlot1.XYData.Clone, PlotArrayType())
-                            .BarChart3DInStructureE.YMinMax = BoxPlot1.YMinMax.Clone
+                            .Frm.SPL = BoxPlot1.SPL.Clone
+                            .Frm.InString = NotesString
+                            .Frm.XYData = CType(BoxPlot1.XYData.Clone, PlotArrayType())
+                            .Frm.YMinMax = BoxPlot1.YMinMax.Clone
                             Dim Dialog1Result As DialogResult = .ShowDialog
 
-                            If .BarChart3DAbortB = False Then
-                                NotesString = .BarChart3DInStructureE.InString
+                            If Not .Cancelled Then
+                                NotesString = .Frm.InString
                             End If
                             .Dispose()
 

@@ -33,10 +33,11 @@ End Module
 
 Partial Module ChartStructures
     ''' <summary>
-    ''' The fitted surface of one group of a 3-D scatter plot: Coefficients(1 To NumTerms) of 1, X, Z, XZ,
+    ''' The fitted surface of one group of a 3-D scatter plot (Count points): Coefficients(1 To NumTerms) of 1, X, Z, XZ,
     ''' X² and Z², and the mean plane's position on each axis (SearchValueX/Y/Z, SearchIndex).
     ''' </summary>
     Public Structure MeanPlaneGroup
+        Public Count As Integer
         Public NumTerms As Integer
         Public Coefficients() As Double
         Public SearchIndex As Integer
