@@ -185,7 +185,7 @@ Namespace Charting
                 ChartHelpers.InitializeAxes(4, Axis)
                 Legend.Reset()
                 Labs.Clear()
-                PD.Reset()
+                PD.Initialize()
                 ReDim Wall(5)
                 ReDim FillStrip(2)
                 Ex.Version = 0
@@ -663,7 +663,7 @@ Namespace Charting
                 ChartHelpers.InitializeAxes(4, Axis)
                 Legend.Reset()
                 Labs.Clear()
-                PD.Reset()
+                PD.Initialize()
                 ReDim Wall(5)
                 ReDim FillStrip(2)
 
@@ -1030,7 +1030,7 @@ Namespace Charting
             ChartAxisHelpers.InitAxis(1, D.Axis(1))
             ChartAxisHelpers.InitAxis(4, D.Axis(4))
 
-            Dim TempGraphics As Graphics = Nothing
+            Dim TempGraphics As Graphics = Image.CreateGraphics() ' measures the axis labels
             Dim I, NumShown As Integer
             Dim NumObs As Integer = 0
             Dim TTPct(,), TTPctOrig(,) As Double
