@@ -169,7 +169,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 		ReDim SeriesArray17(_size)
 
 		AppHelpers.Tick()
-		IntOption82 = ExportHelpers.CountAvailableColumns()
+		IntOption82 = ExportHelpers.GetLastDataRow()
 		AppHelpers.Tick()
 
 		IntOption81 = 1

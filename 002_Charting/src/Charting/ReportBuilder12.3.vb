@@ -141,7 +141,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 		LabelSubstitutesValue.Z = TextOption21
 		LabelSubstitutesValue.ZVar = TextOption21
 
-		ContourRenderer.EditContourPlot(ContourSubType, IntOption75, SeriesArray27, SeriesArray28, SeriesArray29, LabelSubstitutesValue, IntOption112, TextArray09, IntOption115, IntOption114, GraphItemArray, _panelForm)
+		ContourRenderer.EditContourPlot(ContourSubTypeValue, IntOption75, SeriesArray27, SeriesArray28, SeriesArray29, LabelSubstitutesValue, IntOption112, TextArray09, IntOption115, IntOption114, GraphItemArray, _panelForm)
 	End Sub
 	Private Sub WriteNotes()
 		With _panelForm
