@@ -138,7 +138,7 @@ Partial Friend NotInheritable Class ReportBuilder12
                 ' Every listed code must be satisfied. The first shortfall sets the message and
                 ' stops the whole check; later pairs are not examined.
                 For IntOption46 = 1 To IntOption71
-                    GetRequiredCounts(Cube01(_rowIndex, IntOption53, IntOption46), IntOption50, IntOption49)
+                    ParseTerm(Cube01(_rowIndex, IntOption53, IntOption46), IntOption50, IntOption49)
                     If IntOption45 < IntOption50 Then
                         ' Chr(64 + n) turns the group number into its letter, so group 1 is "A"
                         ' and group 6 is "F". _errorMessage is only ever set here, never cleared.
