@@ -108,7 +108,8 @@ Partial Module LabelLayout
 				' split-list path.
 				items(idx) = CStr(field.QuickListVals(idx - 1))
 			Next idx
-		Else
+		ElseIf SharedState.GroupNames IsNot Nothing AndAlso field.ComboList <= UBound(SharedState.GroupNames) Then
+			' The combo lists are not in the files (GroupNames stays empty): no list, no match.
 			count = ColumnParser.SplitToArray(SharedState.GroupNames(field.ComboList), StringTable.Lookup(33410), items)
 		End If
 		

@@ -18,6 +18,7 @@ Partial Public Class PASSFrm
             SharedState.RecordTable(procId).Mode = 1
             LabelLayout.CopyPanelValues(items, n, SharedState.PanelForms(procId), procId)
             LabelLayout.UpdatePanelControls(items, n, SharedState.PanelForms(procId))
+            PowerCalculate.Attach(SharedState.PanelForms(procId))
         End If
         SharedState.PanelForms(procId).Show()
         SharedState.PanelForms(procId).Activate()

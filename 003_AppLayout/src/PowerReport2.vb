@@ -1,6 +1,6 @@
 Partial Module PowerReport2
 
-    Private Sub WriteExactPowerNotes(ByVal section As Integer, ByRef passParams As PassTypes.PassP2Type, ByVal layout As SharedTypes.PageLayoutType)
+    Friend Sub WriteExactPowerNotes(ByVal section As Integer, ByRef passParams As PassTypes.PassP2Type, ByVal layout As SharedTypes.PageLayoutType)
         Dim maxNExact As Double
         ' The limit printed is half the stored one in this case, for example MaxNExactPower 2000
         ' prints as 1000; an odd value such as 1001 prints as 500.5.

@@ -49,9 +49,37 @@ Module ParameterParser
         Next
     End Sub
 
-    ''' <summary>The range type of an item, given by its number in the field.</summary>
+    ''' <summary>
+    ''' The range type of an item, given by its number in the field, and the range its entries are
+    ''' checked against (TryParseEntry): the bounds that the type's name states (Alpha and Power lie
+    ''' strictly between 0 and 1, Prop01 from 0 to 1, AtLeastOne and N_GEk from 1 and k up), the
+    ''' whole number line for the others, as the layout line gives it.
+    ''' </summary>
     Public Sub StoreTaggedReps(ByVal text As String, ByRef item As SharedTypes.PanelObjType)
         item.RangeType = CType(CInt(NumericConverter.ParseNumber(text)), PASS_15.Enums._RangeType)
+        item.RangeMin = Double.MinValue
+        item.RangeMax = Double.MaxValue
+        Select Case item.RangeType
+            Case PASS_15.Enums._RangeType.Alpha, PASS_15.Enums._RangeType.Power
+                item.RangeMin = Double.Epsilon
+                item.RangeMax = 1.0# - 0.000000000000001
+            Case PASS_15.Enums._RangeType.Alpha_LTE1
+                item.RangeMin = Double.Epsilon
+                item.RangeMax = 1.0#
+            Case PASS_15.Enums._RangeType.Prop01
+                item.RangeMin = 0.0#
+                item.RangeMax = 1.0#
+            Case PASS_15.Enums._RangeType.AtLeastOne
+                item.RangeMin = 1.0#
+            Case PASS_15.Enums._RangeType.N_GE0
+                item.RangeMin = 0.0#
+            Case PASS_15.Enums._RangeType.N_GE2
+                item.RangeMin = 2.0#
+            Case PASS_15.Enums._RangeType.N_GE3
+                item.RangeMin = 3.0#
+            Case PASS_15.Enums._RangeType.N_GE4
+                item.RangeMin = 4.0#
+        End Select
     End Sub
 
     ''' <summary>

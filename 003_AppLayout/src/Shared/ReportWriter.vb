@@ -23,4 +23,10 @@ Public Module ReportWriter
         NewParagraph(layout)
     End Sub
 
+    ''' <summary>The lines written so far, as one text; the writer starts empty again.</summary>
+    Public Function TakeText() As String
+        TakeText = Lines.ToString()
+        Lines.Clear()
+    End Function
+
 End Module

@@ -1,0 +1,76 @@
+Imports App.Layout
+Imports System.Windows.Forms
+
+''' <summary>A procedure panel's Calculate: its entries checked by the panel's validation, the power calculated and reported.</summary>
+Public Class PowerCalculateTests
+    ' Items of a page with the given entries in the given slots, as value boxes (kind 80).
+    Private Shared Function Items(ByVal last As Integer, ByVal ParamArray entries() As Object) As SharedTypes.PanelObjType()
+        Dim result(last) As SharedTypes.PanelObjType
+        For k As Integer = 0 To UBound(entries) Step 2
+            With result(CInt(entries(k)))
+                .Type = 80
+                .V = New Object() {entries(k + 1)}
+                .D = New Object() {entries(k + 1)}
+            End With
+        Next
+        Return result
+    End Function
+
+    Private Shared Function ReportRows(ByVal report As String, ByVal start As String) As List(Of String)
+        Dim rows As New List(Of String)
+        For Each line As String In report.Split({vbCrLf, vbLf}, StringSplitOptions.None)
+            If line.StartsWith(start) Then rows.Add(line)
+        Next
+        Return rows
+    End Function
+
+    <Fact>
+    Public Sub OneProportionPowerOfEachSampleSizeIsReported()
+        ' P0 0.5 against P1 0.8, two-sided, alpha 0.05, N 10 and 20 (page 370: P0, P1, N, alpha in 2, 3, 6, 8).
+        Dim report As String = PowerCalculate.Run(370, Items(9, 2, "0.5", 3, "0.8", 6, "10 20", 8, "0.05"))
+        Assert.Equal(2, ReportRows(report, "0.5" & vbTab & "0.8" & vbTab).Count)
+        ' N 10: P(X <= 1 | 0.5) = 11/1024 <= 0.025 < 56/1024, so 0, 1 and 9, 10 are rejected:
+        ' power = 0.2^10 + 10 * 0.8 * 0.2^9 + 10 * 0.8^9 * 0.2 + 0.8^10 = 0.375814.
+        Dim row() As String = ReportRows(report, "0.5" & vbTab & "0.8" & vbTab & "10" & vbTab)(0).Split(CChar(vbTab))
+        Assert.Equal(0.375814, CDbl(row(4)), 6)
+    End Sub
+
+    <Fact>
+    Public Sub TwoMeansTTestPowerIsReported()
+        ' Means 1 and 0, SD 1 in both groups of 10, alpha 0.05 two-sided: df 18, t(0.975) = 2.100922,
+        ' noncentrality Sqrt(5); power = 1 - P(-2.100922 < T'(18, 2.236068) < 2.100922) = 0.562007.
+        Dim report As String = PowerCalculate.Run(149, Items(317, 2, "1", 3, "0", 4, "1", 112, "1", 8, "0.05", 317, "10", 117, "10"))
+        Dim row() As String = ReportRows(report, "10" & vbTab & "10" & vbTab)(0).Split(CChar(vbTab))
+        Assert.Equal(0.562007, CDbl(row(7)), 5)
+    End Sub
+
+    <Fact>
+    Public Sub AlphaOfTwoIsRefusedByThePanel()
+        IniFile.Open(IO.Path.GetTempFileName())
+        SharedState.Store = New ReportModule.ExportOptions()
+        SharedState.Store.Status = ReportModule.StatusCode.Pending
+        CatalogBuilder.Build()
+        Dim main As New PASSFrm()
+        ' The panel's Load reaches App's data window for the tab font; what it raises is kept here.
+        Dim handler As Threading.ThreadExceptionEventHandler = Sub(s, e) Return
+        AddHandler Application.ThreadException, handler
+        Try
+            main.OpenProcedure(383)
+        Finally
+            RemoveHandler Application.ThreadException, handler
+        End Try
+        Dim panel As BRAVATRO.PanelFrm = SharedState.PanelForms(383)
+        ' Page 383: proportions in 2 and 3, alpha in 4, power in 5, sizes in 45 and 47.
+        For Each entry As String() In {New String() {"2", "0.5"}, New String() {"3", "0.8"}, New String() {"4", "2"}, New String() {"5", "0.9"}, New String() {"45", "10"}, New String() {"47", "10"}}
+            panel.Textbox1(CInt(entry(0))).Text = entry(1)
+        Next
+        Dim msg As String = "", bad As Integer
+        Assert.False(PowerCalculate.CheckPanel(panel, msg, bad))
+        Assert.Equal(4, bad)
+        Assert.Equal("2", msg)
+        panel.Textbox1(4).Text = "0.05"
+        Assert.True(PowerCalculate.CheckPanel(panel, msg, bad))
+        panel.Dispose()
+        main.Dispose()
+    End Sub
+End Class
