@@ -283,7 +283,8 @@ Partial Module LabelLayout
         Dim groupName As String = ResourceStrings.Lookup(319988) & CStr(panelIndex)
         Dim keyName As String = ResourceStrings.Lookup(319997)
         Dim defaultValue As String = ResourceStrings.Lookup(1976)
-        entryCount = IniFile.ReadString(section, groupName, keyName, defaultValue, bufferSize)
+        ' Read through Val like the program's other counts: a panel not yet saved has no entry (0).
+        entryCount = Val(IniFile.ReadString(section, groupName, keyName, defaultValue, bufferSize))
         ' The menu has 20 entries, so any extra stored entries are ignored.
         If entryCount > 20 Then
             entryCount = 20

@@ -16,10 +16,20 @@ Module PowerCalculate
     ''' <summary>Joins the panel's Calculate menu entry to Calculate.</summary>
     Public Sub Attach(ByVal panel As BRAVATRO.PanelFrm)
         If panel.MainMenuStrip Is Nothing Then Exit Sub
-        For Each item As ToolStripItem In panel.MainMenuStrip.Items.Find("Menu_Panel_Calculate", True)
-            AddHandler item.Click, Sub(sender As Object, e As EventArgs) Calculate(panel)
-        Next
+        Dim item As ToolStripItem = FindMenuItem(panel.MainMenuStrip.Items, "Menu_Panel_Calculate")
+        If item IsNot Nothing Then AddHandler item.Click, Sub(sender As Object, e As EventArgs) Calculate(panel)
     End Sub
+
+    Private Function FindMenuItem(ByVal items As ToolStripItemCollection, ByVal name As String) As ToolStripItem
+        For Each item As ToolStripItem In items
+            If item.Name = name Then Return item
+            If TypeOf item Is ToolStripDropDownItem Then
+                Dim found As ToolStripItem = FindMenuItem(DirectCast(item, ToolStripDropDownItem).DropDownItems, name)
+                If found IsNot Nothing Then Return found
+            End If
+        Next
+        Return Nothing
+    End Function
 
     Public Sub Calculate(ByVal panel As BRAVATRO.PanelFrm)
         Dim errorMsg As String = "", bad As Integer

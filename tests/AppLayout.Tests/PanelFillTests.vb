@@ -42,8 +42,6 @@ Public Class PanelFillTests
     <Fact>
     Public Sub PanelSavedWithItsValuesIsListedAmongItsRecentFilesAndReadsBack()
         Dim panel As BRAVATRO.PanelFrm = OpenPanel(134)
-        ' The recent-file count's default is a hidden string: the settings file holds the entry.
-        IniFile.WriteKey(IniFile.IniSections.MRU, ResourceStrings.Lookup(319988) & 134, ResourceStrings.Lookup(319997), "0", False)
         panel.Textbox1(21).Text = "3"
         panel.ValidateChildren(ValidationConstraints.None)
         Dim n As Integer = panel.NumFields, items(n) As SharedTypes.PanelObjType
