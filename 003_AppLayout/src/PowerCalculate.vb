@@ -45,12 +45,14 @@ Module PowerCalculate
 
     ''' <summary>
     ''' The item records of the panel's fields, 1 to NumFields, each entry field with the entry its
-    ''' box holds (as the panel's validation reads it, MarkFieldValidity), also one still being typed.
+    ''' box holds (as the panel's validation reads it, MarkFieldValidity), also one still being typed;
+    ''' a field that the restricted trial holds (TrialDisable) keeps its held value.
     ''' </summary>
     Friend Function PanelItems(ByVal panel As BRAVATRO.PanelFrm) As SharedTypes.PanelObjType()
         Dim items(panel.NumFields) As SharedTypes.PanelObjType
         For k As Integer = 1 To panel.NumFields
             items(k) = CType(panel.Field(k), SharedTypes.PanelObjType)
+            If items(k).TrialDisable Then Continue For
             Select Case items(k).Type
                 Case 43, 44, 45, 80, 83
                     items(k).V = New Object() {panel.Textbox1(k).Text}

@@ -44,22 +44,27 @@ Public Class PowerCalculateTests
         Assert.Equal(0.562007, CDbl(row(7)), 5)
     End Sub
 
-    <Fact>
-    Public Sub AlphaOfTwoIsRefusedByThePanel()
+    Private Shared Function OpenPanel(ByVal procId As Integer, ByVal status As ReportModule.StatusCode) As BRAVATRO.PanelFrm
         IniFile.Open(IO.Path.GetTempFileName())
         SharedState.Store = New ReportModule.ExportOptions()
-        SharedState.Store.Status = ReportModule.StatusCode.Pending
+        SharedState.Store.Status = status
         CatalogBuilder.Build()
         Dim main As New PASSFrm()
         ' The panel's Load reaches App's data window for the tab font; what it raises is kept here.
         Dim handler As Threading.ThreadExceptionEventHandler = Sub(s, e) Return
         AddHandler Application.ThreadException, handler
         Try
-            main.OpenProcedure(383)
+            main.OpenProcedure(procId)
         Finally
             RemoveHandler Application.ThreadException, handler
         End Try
-        Dim panel As BRAVATRO.PanelFrm = SharedState.PanelForms(383)
+        main.Dispose()
+        Return SharedState.PanelForms(procId)
+    End Function
+
+    <Fact>
+    Public Sub AlphaOfTwoIsRefusedByThePanel()
+        Dim panel As BRAVATRO.PanelFrm = OpenPanel(383, ReportModule.StatusCode.Pending)
         ' Page 383: proportions in 2 and 3, alpha in 4, power in 5, sizes in 45 and 47.
         For Each entry As String() In {New String() {"2", "0.5"}, New String() {"3", "0.8"}, New String() {"4", "2"}, New String() {"5", "0.9"}, New String() {"45", "10"}, New String() {"47", "10"}}
             panel.Textbox1(CInt(entry(0))).Text = entry(1)
@@ -71,6 +76,14 @@ Public Class PowerCalculateTests
         panel.Textbox1(4).Text = "0.05"
         Assert.True(PowerCalculate.CheckPanel(panel, msg, bad))
         panel.Dispose()
-        main.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub RestrictedTrialHoldsTheCalculatedAlpha()
+        ' A trial past its days (status None): the alpha row is held to its trial default.
+        Dim panel As BRAVATRO.PanelFrm = OpenPanel(383, ReportModule.StatusCode.None)
+        panel.Textbox1(4).Text = "0.05"
+        Assert.Equal(0.15, CDbl(PowerCalculate.PanelItems(panel)(4).V(0)))
+        panel.Dispose()
     End Sub
 End Class
