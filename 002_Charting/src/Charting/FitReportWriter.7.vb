@@ -450,7 +450,7 @@ Partial Friend NotInheritable Class FitReportWriter
     ''' and the denominator is 1 plus denominator terms. For example, Beta = (2, 3, 0.5) with a
     ''' numerator basis of 4 and a denominator basis of 2 gives (2 + 12) / (1 + 1) = 7.
     ''' </summary>
-    Private Sub ComputeFittedValue(ByRef fit As CurveFit.CFitType)
+    Friend Shared Sub ComputeFittedValue(ByRef fit As CurveFit.CFitType)
         Dim missing As Integer
         Dim numerator As Double
         Dim denominator As Double

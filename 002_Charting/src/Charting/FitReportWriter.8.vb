@@ -2,7 +2,7 @@ Namespace Charting
 Partial Friend NotInheritable Class FitReportWriter
 
     '-----------------------------------------------------------------------------------
-    Private Sub ComputePredictionBand(ByRef d As CurveFit.CFitType)
+    Friend Shared Sub ComputePredictionBand(ByRef d As CurveFit.CFitType)
 
         Dim i As Integer
         Dim dd As Double
@@ -91,7 +91,7 @@ Partial Friend NotInheritable Class FitReportWriter
     '==================================================================================
     ' Computes SdErrYhat = Sqrt[MSE*(1 + X'(X'X)^-1X) ].
     '==================================================================================
-    Private Sub ComputePredictionStdError(ByRef d As CurveFit.CFitType)
+    Friend Shared Sub ComputePredictionStdError(ByRef d As CurveFit.CFitType)
 
         Dim i As Integer
         Dim p As Integer

@@ -8,7 +8,7 @@ Partial Friend NotInheritable Class FitReportWriter
     ''' percent-th percentile of the prediction (the fitted value itself at 50) back in raw units.
     ''' A missing X or fit leaves the outputs at -1.7E+308.
     ''' </summary>
-    Private Sub ComputeTransformedFit(ByVal xRaw As Double, ByVal percent As Double, ByRef d As CurveFit.CFitType, _
+    Friend Shared Sub ComputeTransformedFit(ByVal xRaw As Double, ByVal percent As Double, ByRef d As CurveFit.CFitType, _
                                       ByRef yHatRaw As Double, ByRef yHatTran As Double, ByRef sdErr As Double)
         yHatRaw = -1.7E+308
         yHatTran = -1.7E+308

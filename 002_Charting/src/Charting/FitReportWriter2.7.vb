@@ -156,7 +156,7 @@ Partial Friend NotInheritable Class FitReportWriter2
             For row = 1 To fit.FPT.NumObs
                 If fit.XRaw(row) <> -1.7E+308 _
                    AndAlso fit.ResidRaw(row) <> -1.7E+308 Then
-                    ComputeFitValues(fit.XRaw(row), 50, fit, fitX, predicted, stdDev)
+                    FitReportWriter.ComputeTransformedFit(fit.XRaw(row), 50, fit, fitX, predicted, stdDev)
                     '  Residual/std deviation
                     resid = -1.7E+308
                     stdResid = -1.7E+308
@@ -300,7 +300,7 @@ Partial Friend NotInheritable Class FitReportWriter2
             count = 0
             For row = 1 To fit.FPT.NumObs
                 If fit.XRaw(row) <> -1.7E+308 AndAlso fit.ResidRaw(row) <> -1.7E+308 Then
-                    ComputeFitValues(fit.XRaw(row), 50, fit, fitX, predicted, stdDev)
+                    FitReportWriter.ComputeTransformedFit(fit.XRaw(row), 50, fit, fitX, predicted, stdDev)
                     resid = -1.7E+308
                     stdResid = -1.7E+308
                     If Not (fit.YTran(row) = -1.7E+308) And Not (predicted = -1.7E+308) Then
@@ -614,7 +614,7 @@ Partial Friend NotInheritable Class FitReportWriter2
             fit.StoreCheck = 1
             '  Loop through the rows to fill ResidSng for each.
             For fit.Row1 = 1 To fit.FPT.NumObs
-                ComputePrediction(fit)
+                FitReportWriter.ComputePredictionBand(fit)
 
                 If fit.StoreResid > 0 Then
                     '  Update the output matrix with ResidSng
