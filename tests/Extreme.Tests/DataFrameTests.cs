@@ -1,0 +1,60 @@
+using Extreme.Collections;
+using Extreme.Mathematics;
+using Extreme.Mathematics.Generic;
+using Xunit;
+
+namespace Extreme.Tests
+{
+    public class DataFrameTests
+    {
+        // Rows (g, x, y): (a, 1, 10), (b, 2, 20), (a, 3, 30), (b, 4, 40), (a, 5, 60).
+        private static DataFrame<long, string> Frame()
+        {
+            var frame = new DataFrame<long, string>();
+            frame["g"] = Vector<string>.Create(new[] { "a", "b", "a", "b", "a" });
+            frame["x"] = Vector<double>.Create(1.0, 2.0, 3.0, 4.0, 5.0);
+            frame["y"] = Vector<double>.Create(10.0, 20.0, 30.0, 40.0, 60.0);
+            return frame;
+        }
+
+        [Fact]
+        public void AggregateByGroupsTheRowsOnTheKeyColumn()
+        {
+            // Group a: x {1, 3, 5} mean 3, y {10, 30, 60} mean 100/3;
+            // group b: x {2, 4} mean 3, y {20, 40} mean 30.
+            var means = Frame().AggregateBy<string, double>("g", Aggregators.Mean);
+            Assert.Equal(2, means.RowCount);
+            Assert.Equal(2, means.ColumnCount);
+            Assert.Equal("a", means.RowIndex[0]);
+            Assert.Equal("b", means.RowIndex[1]);
+            var x = means.GetColumn("x");
+            var y = means.GetColumn("y");
+            Assert.Equal(3.0, x[0], 12);
+            Assert.Equal(3.0, x[1], 12);
+            Assert.Equal(100.0 / 3, y[0], 12);
+            Assert.Equal(30.0, y[1], 12);
+        }
+    
+
+        [Fact]
+        public void ColumnsWithDifferentRowKeysAreAlignedOnTheirUnion()
+        {
+            // x and w on keys {1, 2}, y on keys {2, 3}: the rows are the union {1, 2, 3}, and each
+            // column is missing where its own keys lack the row.
+            var keys12 = Index.Create(new long[] { 1, 2 });
+            var x = Vector<double>.Create<long>(new[] { 10.0, 20.0 }, keys12);
+            var y = Vector<double>.Create<long>(new[] { 200.0, 300.0 }, Index.Create(new long[] { 2, 3 }));
+            var w = Vector<double>.Create<long>(new[] { 1.0, 2.0 }, keys12);
+            var frame = new DataFrame<long, string>(new IVector[] { x, y, w }, new[] { "x", "y", "w" });
+            Assert.Equal(new long[] { 1, 2, 3 }, frame.RowIndex);
+            var fy = frame.GetColumn("y");
+            var fw = frame.GetColumn("w");
+            Assert.True(double.IsNaN(fy[0]));
+            Assert.Equal(200.0, fy[1]);
+            Assert.Equal(300.0, fy[2]);
+            Assert.Equal(1.0, fw[0]);
+            Assert.Equal(2.0, fw[1]);
+            Assert.True(double.IsNaN(fw[2]));
+        }
+    }
+}
