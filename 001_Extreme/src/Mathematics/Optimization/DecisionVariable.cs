@@ -9,8 +9,8 @@ namespace Extreme.Mathematics.Optimization
             : base(name) { }
 
         /// <summary>
-        /// Gets or sets whether the variable must take an integer value.
+        /// Gets whether the variable must take an integer value.
         /// </summary>
-        public bool IsInteger { get; set; }
+        public bool IsInteger { get; internal set; }
     }
 }

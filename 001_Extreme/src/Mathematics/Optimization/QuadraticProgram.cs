@@ -2,9 +2,9 @@ namespace Extreme.Mathematics.Optimization
 {
     /// <summary>
     /// A quadratic program: a linear program whose objective also has the quadratic term
-    /// 1/2 x'Qx.
+    /// 1/2 x'Qx. The QP solvers (VS) take it; <see cref="LinearProgram.Solve"/> does not see Q.
     /// </summary>
-    public class QuadraticProgram : LinearProgram
+    internal class QuadraticProgram : LinearProgram
     {
         readonly Matrix quadraticTerms;
 
