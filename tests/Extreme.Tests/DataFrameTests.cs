@@ -56,5 +56,25 @@ namespace Extreme.Tests
             Assert.Equal(2.0, fw[1]);
             Assert.True(double.IsNaN(fw[2]));
         }
+    
+
+        [Fact]
+        public void LeftJoinOnTheRowKeysKeepsTheRowsOfTheFirstFrame()
+        {
+            // Keys {0, 1, 2} joined with keys {1, 2, 3}: the rows 0, 1, 2 stay; the second frame's
+            // x is missing for key 0, and the shared column name is changed on each side.
+            var left = new DataFrame<long, string>();
+            left["x"] = Vector<double>.Create<long>(new[] { 1.0, 2.0, 3.0 }, Index.Create(new long[] { 0, 1, 2 }));
+            var right = new DataFrame<long, string>();
+            right["x"] = Vector<double>.Create<long>(new[] { 20.0, 30.0, 40.0 }, Index.Create(new long[] { 1, 2, 3 }));
+            var join = left.JoinOnIndexWith(right, JoinType.Left, k => k + "_l", k => k + "_r");
+            Assert.Equal(new long[] { 0, 1, 2 }, join.RowIndex);
+            Assert.Equal(new[] { "x_l", "x_r" }, join.ColumnIndex);
+            var xr = join.GetColumn("x_r");
+            Assert.True(double.IsNaN(xr[0]));
+            Assert.Equal(20.0, xr[1]);
+            Assert.Equal(30.0, xr[2]);
+            Assert.Equal(3.0, join.GetColumn("x_l")[2]);
+        }
     }
 }

@@ -489,8 +489,8 @@ namespace Extreme.Collections {
 				if (index < 0) {
 					// Add new column
 					if (ColumnCount == 0) {
-						// If the vector does carry an index, rowIndex is not replaced from it
-						// here.
+						// The first column gives the frame its row index: its own, or a made-up
+						// one when it has none and R is long.
 						var newColumnIndex = value.Index as Index<R>;
 						if (newColumnIndex == null) {
 							if (typeof(R) == typeof(long))
@@ -498,7 +498,8 @@ namespace Extreme.Collections {
 							else
 								throw new InvalidOperationException
 									("The first column added to a data frame must have a valid index.");
-						}
+						} else
+							rowIndex = newColumnIndex;
 					}
 					// The new column index is built before the data is added and assigned only
 					// after it, so columnIndex is not changed if Add throws.

@@ -42,7 +42,7 @@ namespace Extreme.Collections
 
         /// <summary>
         /// The elements at the specified positions, in that order; a negative position gives a
-        /// missing value.
+        /// missing value. Without positions (<c>null</c>), a copy of all the elements.
         /// </summary>
         IVector GetValues(int[] indexes);
 

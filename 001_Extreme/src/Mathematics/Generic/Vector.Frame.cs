@@ -49,6 +49,17 @@ namespace Extreme.Mathematics.Generic
             return MapCore(function, result);
         }
 
+        /// <summary>
+        /// Marks a new vector as one whose missing values aggregators must look for, when it
+        /// holds missing values put in here or taken from a vector so marked.
+        /// </summary>
+        private static DenseVector<T> WithMissingValuesChecked(DenseVector<T> result, bool check)
+        {
+            if (check)
+                result.Attributes = result.Attributes.O(true);
+            return result;
+        }
+
         private T GetValueOrMissing(int index)
         {
             return index < 0 ? ElementType<T>.MissingValue : GetValue(index);
@@ -56,11 +67,13 @@ namespace Extreme.Mathematics.Generic
 
         IVector IVector.GetValues(int[] indexes)
         {
-            ArgumentCheck.NotNull(indexes, "indexes");
-            var result = Create(indexes.Length);
-            for (int i = 0; i < indexes.Length; i++)
-                result.SetValue(GetValueOrMissing(indexes[i]), i);
-            return result;
+            // A join gives no positions (null) for a side whose keys are the join's keys.
+            int count = indexes == null ? length : indexes.Length;
+            var result = Create(count);
+            for (int i = 0; i < count; i++)
+                result.SetValue(indexes == null ? GetValue(i) : GetValueOrMissing(indexes[i]), i);
+            return WithMissingValuesChecked(result, Attributes.CheckForMissingValues
+                || (indexes != null && Array.Exists(indexes, (k) => k < 0)));
         }
 
         IVector IVector.AppendMissingValues(int count, bool atStart)
@@ -71,7 +84,7 @@ namespace Extreme.Mathematics.Generic
                 result.SetValue(ElementType<T>.MissingValue, i);
             for (int i = 0; i < length; i++)
                 result.SetValue(GetValue(i), offset + i);
-            return result;
+            return WithMissingValuesChecked(result, Attributes.CheckForMissingValues || count > 0);
         }
 
         IVector IVector.Append(IVector other)
@@ -83,7 +96,7 @@ namespace Extreme.Mathematics.Generic
                 result.SetValue(GetValue(i), i);
             for (int i = 0; i < tail.Length; i++)
                 result.SetValue(tail.GetValue(i), length + i);
-            return result;
+            return WithMissingValuesChecked(result, Attributes.CheckForMissingValues || tail.Attributes.CheckForMissingValues);
         }
 
         IVector IVector.FillMissingValues(Direction direction, int limit)
