@@ -67,6 +67,38 @@ Public Class ChartMetafileTests
         Return chart.Axis(0).Ref.DataMax
     End Function
 
+    ' The largest angle of the rose plot drawn from the angles (one group), as its angle axis holds it.
+    Private Shared Function RoseTop(ByVal angles() As Double, ByVal file As String) As Double
+        Dim d As New ChartStructures.RosePlotInType
+        d.InputParams.NumRows = angles.Length
+        d.InputParams.NumGroups = 1
+        d.InputParams.GroupName = {"", "A"}
+        d.InputParams.MetaFileName = file
+        ReDim d.XYData(angles.Length)
+        For i As Integer = 1 To angles.Length
+            d.XYData(i).X = 0.0
+            d.XYData(i).Y = angles(i - 1)
+            d.XYData(i).Group = 1
+        Next
+        Dim plot As New ChartStructures.RosePlotType
+        plot.Initialize()
+        RosePlotRenderer.RenderRosePlot(d, plot, New System.ComponentModel.BackgroundWorker)
+        Assert.True(IO.File.Exists(file))
+        Return plot.Axis(0).Ref.DataMax
+    End Function
+
+    <Fact>
+    Public Sub RosePlotIsDrawnFromItsAngles()
+        LoadChartDefaults()
+        Dim folder As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())).FullName
+        Try
+            Assert.Equal(200.0, RoseTop({10, 20, 200}, IO.Path.Combine(folder, "a.emf")))
+            Assert.Equal(300.0, RoseTop({10, 20, 300}, IO.Path.Combine(folder, "b.emf")))
+        Finally
+            IO.Directory.Delete(folder, True)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub BoxPlotAndBarChartAreDrawnFromTheirData()
         LoadChartDefaults()

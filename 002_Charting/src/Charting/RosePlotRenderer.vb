@@ -61,7 +61,7 @@ Partial Module RosePlotRenderer
         Dim xValue As Double
         Dim yValid As Boolean
         Dim yValue As Double
-        plot.Meta.Initialize(plot.PlotData.Orientation)
+        plot.Meta.SetOrientation(plot.PlotData.Orientation)
         plot.PlotData.Initialize()
         ' Any existing file with this name is removed first, so the new metafile is not drawn over
         ' old content.
@@ -479,12 +479,12 @@ Partial Module RosePlotRenderer
         Dim centerY As Single
         For groupIndex = 0 To numGroups
             With groupStats(groupIndex)
-                .PtsInGroup = 0
+                .Count = 0
                 .Sx = 0.0
                 .Sy = 0.0
                 .SxY = 0.0
-                .Sx2 = 0.0
-                .Sy2 = 0.0
+                .SXX = 0.0
+                .SYY = 0.0
                 .MeanX = 0.0
                 .MeanY = 0.0
             End With
@@ -530,12 +530,12 @@ Partial Module RosePlotRenderer
                     sortedYIndex(counter.N) = pointIndex
                 End If
                 With groupStats(groupIndex)
-                    .PtsInGroup = .PtsInGroup + 1
+                    .Count = .Count + 1
                     .Sx = .Sx + xValue
                     .Sy = .Sy + yValue
                     .SxY = .SxY + xValue * yValue
-                    .Sx2 = .Sx2 + xValue * xValue
-                    .Sy2 = .Sy2 + yValue * yValue
+                    .SXX = .SXX + xValue * xValue
+                    .SYY = .SYY + yValue * yValue
                 End With
             End If
         Next pointIndex
@@ -885,12 +885,12 @@ Partial Module RosePlotRenderer
         Dim linePixelX, linePixelY, lineSourceX, lineSourceY As Single
         For groupIndex = 0 To numGroups
             With groupStats(groupIndex)
-                .PtsInGroup = 0
+                .Count = 0
                 .Sx = 0.0
                 .Sy = 0.0
                 .SxY = 0.0
-                .Sx2 = 0.0
-                .Sy2 = 0.0
+                .SXX = 0.0
+                .SYY = 0.0
                 .MeanX = 0.0
                 .MeanY = 0.0
             End With
@@ -937,12 +937,12 @@ Partial Module RosePlotRenderer
                     sortedYIndex(counter.N) = pointIndex
                 End If
                 With groupStats(groupIndex)
-                    .PtsInGroup = .PtsInGroup + 1
+                    .Count = .Count + 1
                     .Sx = .Sx + xValue
                     .Sy = .Sy + yValue
                     .SxY = .SxY + xValue * yValue
-                    .Sx2 = .Sx2 + xValue * xValue
-                    .Sy2 = .Sy2 + yValue * yValue
+                    .SXX = .SXX + xValue * xValue
+                    .SYY = .SYY + yValue * yValue
                 End With
                 ' The mean direction is a vector mean: sine and cosine are summed per group
                 ' instead of averaging degrees. This way 350 and 10 do not average to 180. The
@@ -1151,12 +1151,12 @@ Partial Module RosePlotRenderer
                     sortedYIndex(counter.N) = pointIndex
                 End If
                 With groupStats(groupIndex)
-                    .PtsInGroup = .PtsInGroup + 1
+                    .Count = .Count + 1
                     .Sx = .Sx + xValue
                     .Sy = .Sy + yValue
                     .SxY = .SxY + xValue * yValue
-                    .Sx2 = .Sx2 + xValue * xValue
-                    .Sy2 = .Sy2 + yValue * yValue
+                    .SXX = .SXX + xValue * xValue
+                    .SYY = .SYY + yValue * yValue
                 End With
             End If
         Next pointIndex
