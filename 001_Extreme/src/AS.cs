@@ -58,7 +58,7 @@ namespace Extreme
             count = 0;
             int variable;
             double value, fraction;
-            foreach (var n in ano.get_V())
+            foreach (var n in ano.IntegerVariables)
             {
                 variable = n;
                 value = values[variable];
@@ -120,7 +120,7 @@ namespace Extreme
             // replaced with QR.Z.
             if (!optimizer.bql)
             {
-                optimizer.get_O().KB();
+                optimizer.get_Basis().KB();
                 optimizer.set_O(QR.Z);
                 optimizer.bql = true;
             }

@@ -13,7 +13,7 @@ namespace Extreme {
     /// </summary>
     class MS : TR {
         int averageNumberOfNonZerosPerColumn;
-        UZ basisMatrixLU;
+        SparseSingularLUDecomposition basisMatrixLU;
         SparseCompressedColumnMatrix basisMatrix;
         LS E;
         int singularityCounter;
@@ -88,7 +88,7 @@ namespace Extreme {
             }
 
             SparseCompressedColumnMatrix T = Matrix.CreateSparse(m, m, k);
-            T.ZF();
+            T.BeginFill();
             j = 0;
             while (j < m) {
                 T.YF(j, ama.brd[FB(j)] as QO<double>);
@@ -100,19 +100,19 @@ namespace Extreme {
         protected override void DB() {
             // REFACTORIZE
             var sparseBasis = FB();
-            basisMatrixLU = (UZ)sparseBasis.GetLUDecomposition(true);
+            basisMatrixLU = (SparseSingularLUDecomposition)sparseBasis.GetLUDecomposition(true);
 
             // Integer division: fewer than 3 nonzeros per column on average marks the basis as
             // very sparse.
             if (sparseBasis.NonzeroCount / sparseBasis.ColumnCount < 3)
                 basisMatrixLU.set_YF(10);
 
-            basisMatrixLU.ZF(etaTolerance);
+            basisMatrixLU.Decompose(etaTolerance);
 
             FB(basisMatrixLU.ColumnPermutation);
 
             int numLZ = ((SparseMatrix)basisMatrixLU.LowerTriangularFactor).NonzeroCount + ((SparseMatrix)basisMatrixLU.UpperTriangularFactor).NonzeroCount;
-            averageNumberOfNonZerosPerColumn = numLZ / basisMatrixLU.BaseMatrix.V;
+            averageNumberOfNonZerosPerColumn = numLZ / basisMatrixLU.BaseMatrix.ColumnCount;
 
             // On a singular factor, the transpose and eta setup are skipped and only the counter
             // grows. Callers must check get_V before solving.
@@ -167,7 +167,7 @@ namespace Extreme {
                     denseu = dqa();
                 else
                     denseu.SetValue(0);
-                method = basisMatrixLU.OF(A as QO<double>, denseu.StorageArray, P);
+                method = basisMatrixLU.SolveSparse(A as QO<double>, denseu.StorageArray, P);
             }
             else {
                 if (denseu == null)
@@ -175,7 +175,7 @@ namespace Extreme {
 
                 // Copy A to U while permuting rows
                 var tmp = A.CopyTo(denseu);
-                denseu.Permute(basisMatrixLU.RowPermutation);
+                denseu.Permute(basisMatrixLU.RowPermutation, false);
 
                 // get result of forward substitution
                 basisMatrixLU.LowerTriangularFactor.Solve(denseu, true);
@@ -206,7 +206,7 @@ namespace Extreme {
                         continue;
                     x[i] = 0;
                     if (Math.Abs(X) >= 1e-14)
-                        U2.YF(X, i);
+                        U2.AppendEntry(X, i);
                 }
             }
             else {
@@ -248,7 +248,7 @@ namespace Extreme {
                     // Small entries are cleared from the shared scratch buffer while being
                     // scattered through the row permutation.
                     if (Math.Abs(p) > 1e-14)
-                        E2.YF(p, P[i]);
+                        E2.AppendEntry(p, P[i]);
                 }
             }
             else
@@ -292,8 +292,8 @@ namespace Extreme {
                 }
 
                 SU<double> pos = ((QO<double>)x).FE();
-                Array.Copy(pos.get_O(), pos.get_V(), etaIndices, len, num);
-                Array.Copy(pos.get_O(), pos.get_V(), etaValues, len, num);
+                Array.Copy(pos.Indexes, pos.Beg, etaIndices, len, num);
+                Array.Copy(pos.Values, pos.Beg, etaValues, len, num);
                 int last = len + num;
                 // Stores the eta column minus the identity: 1/p-1 at the pivot and -x_i/p
                 // elsewhere. Applying it is then v += v[pivot]*eta. A zero pivot entry yields

@@ -15,7 +15,7 @@ namespace Extreme {
         public override void O(TR basis) {
             // The weights array is taken by reference, so updates made by the basis are seen
             // without copying.
-            deweights = basis.get_FB().StorageArray;
+            deweights = basis.get_DualWeights().StorageArray;
         }
 
 
@@ -29,7 +29,7 @@ namespace Extreme {
             QO<double> aSparse = A as QO<double>;
             if (!ReferenceEquals(aSparse, null)) {
                 var aS = aSparse.FE();
-                AB(aS.get_O(), aS.get_O(), w.StorageArray, b.StorageArray, devex, aS.get_V(), aS.get_Z(), solution);
+                AB(aS.Indexes, aS.Values, w.StorageArray, b.StorageArray, devex, aS.Beg, aS.End, solution);
             }
             else {
                 double[] Ad = A.AsDenseVector().StorageArray;
@@ -42,8 +42,8 @@ namespace Extreme {
         }
 
         /// <summary>
-        /// The values array is passed here as aS.get_O(), the same array as the indices. Ties go to
-        /// the later row because of the &gt;=.
+        /// Scores the stored entries of a sparse vector of residuals. Ties go to the later row
+        /// because of the &gt;=.
         /// </summary>
         private void AB(int[] indices, double[] values, double[] w, double[] cb, bool devex, int index, int count, GS solution) {
             while (index < count) {

@@ -6,7 +6,7 @@ using Extreme.Mathematics;
 namespace Extreme
 {
     /// <include file='Inc/SparseSingularLUDecomposition.xml' path="SparseSingularLUDecomposition/ClassInfo/*" />
-    internal class SparseSingularLUDecomposition : LUDecomposition, ISparseSingularLUDecomposition
+    internal partial class SparseSingularLUDecomposition : LUDecomposition, ISparseSingularLUDecomposition
     {
         #region Private fields
 
@@ -126,7 +126,7 @@ namespace Extreme
                 switch (columnOrdering)
                 {
                     case SparseColumnOrdering.MinimumDegreeAtA:
-                        q = matrix2.GetColumnOrdering();
+                        q = matrix2.ColumnCount >= minimumOrderedSize ? matrix2.GetColumnOrdering() : new Permutation(matrix2.ColumnCount);
                         break;
                     default:
                         q = new Permutation(matrix2.ColumnCount);

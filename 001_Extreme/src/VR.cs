@@ -67,8 +67,8 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
                 {
                     // Shouldn't happen, but it likely means that we suffer from
                     // numerical instability, in any case: retry.
-                    if (amg.get_O().get_GB() > 100)
-                        amg.get_O().KB();
+                    if (amg.get_Basis().get_GB() > 100)
+                        amg.get_Basis().KB();
                     continue;
                 }
                 else if (argument <= minArgument)
@@ -234,14 +234,14 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
 
             // When this is set, the dual sign checks against the bound status are skipped;
             // otherwise a wrong sign makes the method return -2.
-            bool skipStatusCheck = amg.get_O();
+            bool skipStatusCheck = amg.get_SkipDualCheck();
             SU<double> storage = ((QO<double>)normalVector).FE();
             // Only the storage slots from start to count are used; values and indices share these
             // positions.
-            int start = storage.get_V();
-            int count = storage.get_Z();
-            int[] indices = storage.get_O();
-            double[] values = storage.get_O();
+            int start = storage.Beg;
+            int count = storage.End;
+            int[] indices = storage.Indexes;
+            double[] values = storage.Values;
 
             // Both vectors are sparse, but the normal vector has few elements, so
             // we iterate over it and look at the dense vector only on the index

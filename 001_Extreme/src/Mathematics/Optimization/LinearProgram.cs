@@ -12,6 +12,9 @@ namespace Extreme.Mathematics.Optimization
     public class LinearProgram
     {
         const double Tolerance = 1e-9;
+        // The revised simplex method factorizes its basis anew after alj + m / alk updates
+        // (m rows).
+        internal const int alj = 50, alk = 10;
 
         internal ExtremumType alg;
         readonly List<LinearProgramVariable> variables = new List<LinearProgramVariable>();

@@ -1,0 +1,54 @@
+namespace Extreme
+{
+    using System;
+    using System.Collections.Generic;
+
+    /// <summary>
+    /// A node of a branch-and-bound search: its depth and the bound its parent gave it. Nodes
+    /// with the smaller bound come first.
+    /// </summary>
+    internal abstract class HH : IComparable<HH>
+    {
+        int depth;
+        double bound;
+
+        protected HH(int depth, double bound)
+        {
+            this.depth = depth;
+            this.bound = bound;
+        }
+
+        /// <summary>The depth of the node in the search tree.</summary>
+        public int get_DB()
+        {
+            return depth;
+        }
+
+        /// <summary>The node's objective value; before it is solved, its bound.</summary>
+        public virtual double get_O()
+        {
+            return bound;
+        }
+
+        /// <summary>Solves the node's relaxation and returns its objective value.</summary>
+        public abstract double V();
+
+        /// <summary>Whether the solution satisfies the integrality conditions.</summary>
+        public abstract bool Z { get; }
+
+        /// <summary>Whether the node has an optimal solution.</summary>
+        public abstract bool AB { get; }
+
+        /// <summary>The child nodes.</summary>
+        public abstract IEnumerable<HH> BB();
+
+        public virtual int CompareTo(HH other)
+        {
+            if (bound < other.bound)
+                return -1;
+            if (bound > other.bound)
+                return 1;
+            return 0;
+        }
+    }
+}

@@ -1,0 +1,10 @@
+namespace Extreme
+{
+    /// <summary>
+    /// The empty linear program a simplex method holds when it has no program of its own.
+    /// </summary>
+    internal static class QR
+    {
+        internal static readonly WR Z = new WR(0, 0, new double[0], new double[0], new double[0]);
+    }
+}

@@ -1,0 +1,19 @@
+namespace Extreme
+{
+    /// <summary>
+    /// The states of the variables of a simplex basis, one per column (the structural columns
+    /// followed by the slacks).
+    /// </summary>
+    internal abstract class SR
+    {
+        internal OR[] O;
+
+        /// <summary>
+        /// The state of variable <paramref name="variable"/>.
+        /// </summary>
+        public OR FB(int variable)
+        {
+            return O[variable];
+        }
+    }
+}

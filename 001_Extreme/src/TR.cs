@@ -1,0 +1,201 @@
+namespace Extreme
+{
+    using System;
+    using Extreme.Mathematics;
+    using Extreme.Mathematics.LinearAlgebra;
+
+    /// <summary>
+    /// A basis of the simplex method: which variable is basic at each position, the states of
+    /// the others, and a factorization that solves with the basis matrix (FTRAN, BB) and its
+    /// transpose (BTRAN, CB), updated column by column (EB) and refactorized when the updates
+    /// reach their limit.
+    /// </summary>
+    internal abstract class TR : SR
+    {
+        /// <summary>The simplex method that owns the basis.</summary>
+        protected IAB ama;
+        int[] head;
+        DenseVector weights;
+        int updateCount, updateLimit = 100;
+        bool stale = true;
+
+        protected TR(IAB linearProgram)
+        {
+            ama = linearProgram;
+            int m = linearProgram.get_O();
+            head = new int[m];
+            weights = Vector.Create(m, i => 1.0);
+        }
+
+        /// <summary>
+        /// Takes over the basic variables, states and weights of another basis.
+        /// </summary>
+        public virtual void O(TR oldBasis)
+        {
+            head = (int[])oldBasis.head.Clone();
+            ((SR)this).O = (OR[])((SR)oldBasis).O.Clone();
+            weights = oldBasis.weights.ToDenseVector();
+            stale = true;
+        }
+
+        /// <summary>The number of basic variables (rows).</summary>
+        public int get_FB()
+        {
+            return head.Length;
+        }
+
+        /// <summary>The variable that is basic at position <paramref name="position"/>.</summary>
+        public new int FB(int position)
+        {
+            return head[position];
+        }
+
+        /// <summary>
+        /// Reorders the basic positions after a factorization whose column permutation is
+        /// <paramref name="columnPermutation"/>: position k takes the variable of position q[k].
+        /// </summary>
+        protected void FB(Permutation columnPermutation)
+        {
+            int[] oldHead = (int[])head.Clone();
+            double[] w = weights.StorageArray;
+            double[] oldWeights = (double[])w.Clone();
+            for (int k = 0; k < head.Length; k++)
+            {
+                head[k] = oldHead[columnPermutation[k]];
+                w[k] = oldWeights[columnPermutation[k]];
+            }
+        }
+
+        /// <summary>
+        /// The dual steepest-edge weights of the rows (the squared norms of the rows of the
+        /// inverse basis).
+        /// </summary>
+        public DenseVector get_DualWeights()
+        {
+            return weights;
+        }
+
+        /// <summary>Whether the last factorization found the basis matrix singular.</summary>
+        public abstract bool get_V();
+
+        /// <summary>
+        /// Repairs a singular basis: the slacks become the basis; the structural variables that
+        /// were basic become nonbasic (the simplex method then places them at a bound).
+        /// </summary>
+        public virtual void AB()
+        {
+            OR[] states = ((SR)this).O;
+            int n = states.Length - head.Length;
+            for (int k = 0; k < head.Length; k++)
+            {
+                if (head[k] < n)
+                    states[head[k]] = OR.AB;
+                head[k] = n + k;
+                states[n + k] = OR.O;
+                weights[k] = 1.0;
+            }
+            stale = true;
+        }
+
+        /// <summary>A figure of the factorization (the basis's own).</summary>
+        public abstract int Z();
+
+        /// <summary>
+        /// Records that the basic variable at position <paramref name="position"/> was replaced by
+        /// the column whose transformed column is <paramref name="a"/>; returns true when the
+        /// factorization must be computed anew instead.
+        /// </summary>
+        public abstract bool EB(int position, Vector a);
+
+        /// <summary>Factorizes the basis matrix.</summary>
+        protected abstract void DB();
+
+        /// <summary>FTRAN: solves B u = a.</summary>
+        public abstract void BB(Vector a, Vector u);
+
+        /// <summary>BTRAN: solves B' v2 = v.</summary>
+        public abstract void CB(Vector v, Vector v2);
+
+        /// <summary>The number of updates allowed before the basis is factorized anew.</summary>
+        public int get_HB()
+        {
+            return updateLimit;
+        }
+
+        public void set_HB(int value)
+        {
+            updateLimit = value;
+        }
+
+        /// <summary>
+        /// Lowers the update limit to <paramref name="limit"/> when that is smaller.
+        /// </summary>
+        public void HB(int limit)
+        {
+            if (limit < updateLimit)
+                updateLimit = limit;
+        }
+
+        /// <summary>The number of updates since the last factorization.</summary>
+        public int get_GB()
+        {
+            return updateCount;
+        }
+
+        /// <summary>Counts an update.</summary>
+        protected void JB()
+        {
+            updateCount++;
+        }
+
+        /// <summary>Starts counting the updates anew (after a factorization).</summary>
+        protected void IB()
+        {
+            updateCount = 0;
+        }
+
+        /// <summary>
+        /// Drops the factorization: it is computed anew before the basis is next used.
+        /// </summary>
+        public void KB()
+        {
+            stale = true;
+        }
+
+        internal bool IsStale
+        {
+            get { return stale; }
+        }
+
+        /// <summary>
+        /// The slack basis: every slack basic, every structural variable nonbasic.
+        /// </summary>
+        internal void SetSlackBasis(OR[] states)
+        {
+            ((SR)this).O = states;
+            int n = states.Length - head.Length;
+            for (int k = 0; k < head.Length; k++)
+            {
+                head[k] = n + k;
+                states[n + k] = OR.O;
+                weights[k] = 1.0;
+            }
+            stale = true;
+        }
+
+        /// <summary>
+        /// Makes <paramref name="variable"/> basic at <paramref name="position"/>.
+        /// </summary>
+        internal void SetBasic(int position, int variable)
+        {
+            head[position] = variable;
+        }
+
+        /// <summary>Factorizes the basis matrix.</summary>
+        internal void Refactor()
+        {
+            DB();
+            stale = false;
+        }
+    }
+}
