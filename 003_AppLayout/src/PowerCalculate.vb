@@ -20,7 +20,7 @@ Module PowerCalculate
         If item IsNot Nothing Then AddHandler item.Click, Sub(sender As Object, e As EventArgs) Calculate(panel)
     End Sub
 
-    Private Function FindMenuItem(ByVal items As ToolStripItemCollection, ByVal name As String) As ToolStripItem
+    Friend Function FindMenuItem(ByVal items As ToolStripItemCollection, ByVal name As String) As ToolStripItem
         For Each item As ToolStripItem In items
             If item.Name = name Then Return item
             If TypeOf item Is ToolStripDropDownItem Then

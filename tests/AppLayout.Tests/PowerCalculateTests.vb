@@ -3,12 +3,25 @@ Imports System.Windows.Forms
 
 ''' <summary>A procedure panel's Calculate: its entries checked by the panel's validation, the power calculated and reported.</summary>
 Public Class PowerCalculateTests
-    ' Items of a page with the given entries in the given slots, as value boxes (kind 80).
+    ' Items of a page with the given entries in the given slots, as value boxes (kind 80) one
+    ' below the other on the first tab; the other slots unused.
     Private Shared Function Items(ByVal last As Integer, ByVal ParamArray entries() As Object) As SharedTypes.PanelObjType()
         Dim result(last) As SharedTypes.PanelObjType
+        For k As Integer = 1 To last
+            result(k).Type = -1
+            result(k).Page = -1
+        Next
         For k As Integer = 0 To UBound(entries) Step 2
             With result(CInt(entries(k)))
                 .Type = 80
+                .RangeMin = Double.MinValue
+                .RangeMax = Double.MaxValue
+                .Page = 0
+                .Top = 10 + 15 * k
+                .LeftEdge = 10
+                .Width = 100
+                .NumControls = 2
+                .ControlType = New Integer() {0, 19, 18}
                 .V = New Object() {entries(k + 1)}
                 .D = New Object() {entries(k + 1)}
             End With
@@ -25,14 +38,31 @@ Public Class PowerCalculateTests
     End Function
 
     <Fact>
-    Public Sub OneProportionPowerOfEachSampleSizeIsReported()
-        ' P0 0.5 against P1 0.8, two-sided, alpha 0.05, N 10 and 20 (page 370: P0, P1, N, alpha in 2, 3, 6, 8).
-        Dim report As String = PowerCalculate.Run(370, Items(9, 2, "0.5", 3, "0.8", 6, "10 20", 8, "0.05"))
+    Public Sub OneProportionPowerOfEachSampleSizeGoesToTheOutputWindow()
+        ' Page 370's panel (P0, P1, N, alpha in items 2, 3, 6, 8), built as the main window builds it;
+        ' P0 0.5 against P1 0.8, two-sided, alpha 0.05, N 10 and 20 entered, then its Calculate.
+        Dim fields() As SharedTypes.PanelObjType = Items(9, 2, "0.5", 3, "0.8", 6, "1", 8, "0.05")
+        Dim panel As New BRAVATRO.PanelFrm
+        panel.ProcIdNum = 370
+        panel.InitFromFields(fields, 9, "")
+        panel.Panel_Init()
+        LabelLayout.UpdatePanelControls(fields, 9, panel)
+        PowerCalculate.Attach(panel)
+        panel.Textbox1(6).Text = "10 20"
+        SharedState.MainOutputForm = New BRAVATRO.OutputFrm(Charting.DpiScaler.SizeMode.Normal, 0)
+        SharedState.MainOutputForm.StartOutputFrm()
+        ' (A refused entry would stop Calculate at its message box.)
+        Dim msg As String = "", bad As Integer
+        Assert.True(PowerCalculate.CheckPanel(panel, msg, bad))
+        PowerCalculate.FindMenuItem(panel.MainMenuStrip.Items, "Menu_Panel_Calculate").PerformClick()
+        Dim report As String = SharedState.MainOutputForm.Controls.Find("textControl1", True)(0).Text
         Assert.Equal(2, ReportRows(report, "0.5" & vbTab & "0.8" & vbTab).Count)
         ' N 10: P(X <= 1 | 0.5) = 11/1024 <= 0.025 < 56/1024, so 0, 1 and 9, 10 are rejected:
         ' power = 0.2^10 + 10 * 0.8 * 0.2^9 + 10 * 0.8^9 * 0.2 + 0.8^10 = 0.375814.
         Dim row() As String = ReportRows(report, "0.5" & vbTab & "0.8" & vbTab & "10" & vbTab)(0).Split(CChar(vbTab))
         Assert.Equal(0.375814, CDbl(row(4)), 6)
+        SharedState.MainOutputForm.Dispose()
+        panel.Dispose()
     End Sub
 
     <Fact>
