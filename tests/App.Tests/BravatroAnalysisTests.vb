@@ -48,4 +48,46 @@ Public Class BravatroAnalysisTests
         Assert.Equal(2.0, options.m_Chi_Sq.Lower, 9)
         Assert.Equal(2.0, options.Hypotheses(1).Ts, 9)
     End Sub
+
+    Private Shared Function Record(ParamArray values() As Double) As Context.DataRecord2
+        Return New Context.DataRecord2 With {.Values = values, .X = values}
+    End Function
+
+    Private Shared Function Report(title As String) As PlotData.HeType
+        Dim he As New PlotData.HeType
+        he.PageTitle.Title = title
+        he.FirstTopTitle = 1
+        Return he
+    End Function
+
+    Private Shared Function ReportText(run As Action(Of BRAVATRO.PanelFrm)) As String
+        Dim frm As New BRAVATRO.OutputFrm(DpiScaler.SizeMode.Normal, 1)
+        frm.StartOutputFrm()
+        ReportSettings.EditorHost = frm
+        ' The output window sets the lines per table (ReportPrinter.ConfigureOutputForm); 0 would
+        ' never end a page.
+        ReportSettings.LayoutSettings.MaxCount = 100
+        Using panel As New BRAVATRO.PanelFrm()
+            run(panel)
+        End Using
+        Return frm.textControl1.Text
+    End Function
+
+    <Fact>
+    Public Sub LinearProgramReportTotalsTheObjective()
+        ' The solved program's report (the solving step is in no file): x = 2, y = 3 with
+        ' objective coefficients 5 and 4 give 2 * 5 + 3 * 4 = 22; constraint x + 2y reaches 8.
+        Dim lp As New BRAVATRO.LP11Code()
+        Dim constraint = Record(0, 1, 2)
+        constraint.Response = 1 : constraint.Max = 20 : constraint.Number = 1
+        SetField(lp, "Rows", New Context.DataRecord2() {Nothing, constraint, Record(0, 5, 4), Record(0, 2, 3)})
+        SetField(lp, "ItemM", 1) : SetField(lp, "StatN", 2) : SetField(lp, "StatL", 2) : SetField(lp, "StatMe", 3)
+        SetField(lp, "LetN", New String() {"", "x", "y"})
+        SetField(lp, "Frmt", New String() {"", "0", "0"})
+        SetField(lp, "RulerStops", New PlotData.RulerType(4) {})
+        SetField(lp, "Section2", Report("Linear program"))
+        Dim text = ReportText(Sub(panel) lp.Run(361, Cells(10), panel))
+        Assert.Contains(vbTab & vbTab & "22", text)
+        Assert.Contains(vbTab & "8" & vbTab & "20", text)
+    End Sub
 End Class
