@@ -8,6 +8,7 @@ namespace Extreme.Mathematics
     public static class NumericsConfiguration
     {
         private static Random defaultRandomNumberGenerator = new Random();
+        private static readonly SummaryOptions summaryOptions = new SummaryOptions();
 
         /// <summary>Gets or sets the random number generator used where none is given.</summary>
         public static Random DefaultRandomNumberGenerator
@@ -19,6 +20,12 @@ namespace Extreme.Mathematics
                     throw new ArgumentNullException("value");
                 defaultRandomNumberGenerator = value;
             }
+        }
+
+        /// <summary>Gets how text summaries are laid out where no options are given.</summary>
+        public static SummaryOptions SummaryOptions
+        {
+            get { return summaryOptions; }
         }
     }
 }

@@ -1,0 +1,255 @@
+using Extreme.Collections;
+using Extreme.Mathematics;
+using Extreme.Mathematics.Generic;
+using Extreme.Mathematics.Generic.LinearAlgebra.Implementation;
+using Extreme.Mathematics.LinearAlgebra.Complex;
+using Xunit;
+using C = Extreme.Mathematics.Complex<double>;
+
+namespace Extreme.Tests
+{
+    public class GenericLapackTests
+    {
+        static readonly C I = new C(0, 1);
+
+        [Fact]
+        public void ComplexBandLUSolvesWithARowInterchange()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // A = [1 i 0; 2 3 1; 0 -i 2], kl = ku = 1, stored with room for the fill-in: a(i,j) in
+            // row 2+i-j. x = [1 i 1] gives b = A x = [0, 3+3i, 3]. Column 0 pivots on row 2.
+            var ab = new Array2D<C>(new C[] {
+                0, 0, 1, 2,
+                0, I, 3, -I,
+                0, 1, 2, 0 }, 0, 4);
+            var ipiv = new Array1D<int>(3);
+            BO<double>.Z(3, 3, 1, 1, ab, ipiv, out int info);
+            Assert.Equal(0, info);
+            Assert.Equal(2, ipiv[0]);
+            var b = new Array2D<C>(new C[] { 0, new C(3, 3), 3 }, 0, 3);
+            BO<double>.Gbtrs(TransposeOperation.None, 3, 1, 1, 1, ab, ipiv, b, out info);
+            Assert.Equal(0, info);
+            Assert.Equal(1.0, b[0, 0].Re, 12);
+            Assert.Equal(0.0, b[0, 0].Im, 12);
+            Assert.Equal(0.0, b[1, 0].Re, 12);
+            Assert.Equal(1.0, b[1, 0].Im, 12);
+            Assert.Equal(1.0, b[2, 0].Re, 12);
+            Assert.Equal(0.0, b[2, 0].Im, 12);
+        }
+
+        [Fact]
+        public void ComplexBandConditionOfADiagonalMatrixIsExact()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // A = diag(2, 4i, 1) stored as a band with kl = ku = 1: |A|_1 = 4 and |inv(A)|_1 = 1,
+            // so rcond = 1/4. The estimate runs the scaled band solves (ZLATBS).
+            var ab = new Array2D<C>(new C[] {
+                0, 0, 2, 0,
+                0, 0, 4 * I, 0,
+                0, 0, 1, 0 }, 0, 4);
+            var ipiv = new Array1D<int>(3);
+            BO<double>.Z(3, 3, 1, 1, ab, ipiv, out int info);
+            BO<double>.O(MatrixNorm.OneNorm, 3, 1, 1, ab, ipiv, 4.0, out double rcond,
+                new Array1D<C>(6), new Array1D<double>(3), out info);
+            Assert.Equal(0, info);
+            Assert.Equal(0.25, rcond, 12);
+        }
+
+        [Fact]
+        public void HermitianIndefiniteSolveUsesTheUDUFactors()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // U = [1 i; 0 1], D = diag(1, 2): A = U D U^H = [3 2i; -2i 2]. x = [1 1] gives
+            // b = [3+2i, 2-2i]. The factors are stored as ZHETRF leaves them (upper, 1 by 1 pivots).
+            var a = new Array2D<C>(new C[] { 1, 0, I, 2 }, 0, 2);
+            var ipiv = new Array1D<int>(new[] { 1, 2 });
+            var b = new Array2D<C>(new C[] { new C(3, 2), new C(2, -2) }, 0, 2);
+            BO<double>.Hetrs(MatrixTriangle.Upper, 2, 1, a, ipiv, b, out int info);
+            Assert.Equal(0, info);
+            Assert.Equal(1.0, b[0, 0].Re, 12);
+            Assert.Equal(0.0, b[0, 0].Im, 12);
+            Assert.Equal(1.0, b[1, 0].Re, 12);
+            Assert.Equal(0.0, b[1, 0].Im, 12);
+        }
+    
+
+        [Fact]
+        public void HermitianCholeskySolvesThroughTheLowerFactor()
+        {
+            // A = [4 2+2i; 2-2i 6] = L L^H with L = [2 0; 1-i 2]. x = [1 i] gives
+            // b = A x = [2+2i, 2+4i].
+            var a = new ComplexHermitianMatrix(2, new[] { new DoubleComplex(4), new DoubleComplex(2, -2),
+                DoubleComplex.Zero, new DoubleComplex(6) }, MatrixTriangle.Lower);
+            var chol = a.GetCholeskyDecomposition(false);
+            var l = chol.LowerTriangularFactor;
+            Assert.Equal(1.0, l[1, 0].Re, 12);
+            Assert.Equal(-1.0, l[1, 0].Im, 12);
+            Assert.Equal(2.0, l[1, 1].Re, 12);
+            var x = chol.Solve(new ComplexDenseVector(2, new[] { new DoubleComplex(2, 2), new DoubleComplex(2, 4) }), false);
+            Assert.Equal(1.0, x[0].Re, 12);
+            Assert.Equal(0.0, x[0].Im, 12);
+            Assert.Equal(0.0, x[1].Re, 12);
+            Assert.Equal(1.0, x[1].Im, 12);
+        }
+
+        [Fact]
+        public void SymmetricIndefiniteSolveTakesATwoByTwoPivot()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // A = [0 1 2; 1 0 3; 2 3 0] has a zero diagonal, so the factorization needs a 2 by 2
+            // pivot block (a negative ipiv). x = [1 1 1] gives b = [3 4 5].
+            foreach (var triangle in new[] { MatrixTriangle.Upper, MatrixTriangle.Lower })
+            {
+                var a = new Array2D<double>(new double[] { 0, 1, 2, 1, 0, 3, 2, 3, 0 }, 0, 3);
+                var ipiv = new Array1D<int>(3);
+                BO<double>.O(triangle, 3, a, ipiv, new Array1D<double>(3 * 64), 3 * 64, out int info);
+                Assert.Equal(0, info);
+                Assert.True(ipiv[0] < 0 || ipiv[1] < 0 || ipiv[2] < 0);
+                var b = new Array2D<double>(new double[] { 3, 4, 5 }, 0, 3);
+                BO<double>.V(triangle, 3, 1, a, ipiv, b, out info);
+                for (int i = 0; i < 3; i++)
+                    Assert.Equal(1.0, b[i, 0], 12);
+            }
+        }
+
+        [Fact]
+        public void SymmetricIndefiniteBlockedFactorizationSolves()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // Order 70 is above the block size, so panels of columns are factored (DLASYF) before
+            // the last unblocked step. A(i,j) = 1/(1+|i-j|) off the diagonal, +-(i+1) on it; b is
+            // A times a vector of ones, so the solve must give ones.
+            const int n = 70;
+            foreach (var triangle in new[] { MatrixTriangle.Upper, MatrixTriangle.Lower })
+            {
+                var a = new Array2D<double>(n, n);
+                var b = new Array2D<double>(n, 1);
+                for (int i = 0; i < n; i++)
+                    for (int j = 0; j < n; j++)
+                    {
+                        a[i, j] = i == j ? (i % 2 == 0 ? i + 1 : -(i + 1)) : 1.0 / (1 + System.Math.Abs(i - j));
+                        b[i, 0] += a[i, j];
+                    }
+                var ipiv = new Array1D<int>(n);
+                BO<double>.O(triangle, n, a, ipiv, new Array1D<double>(n * 64), n * 64, out int info);
+                Assert.Equal(0, info);
+                BO<double>.V(triangle, n, 1, a, ipiv, b, out info);
+                for (int i = 0; i < n; i++)
+                    Assert.Equal(1.0, b[i, 0], 10);
+            }
+        }
+
+        [Fact]
+        public void TridiagonalEigenvectorsInAComplexMatrix()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // T = [2 1 0; 1 2 1; 0 1 2] has the eigenvalues 2 - sqrt(2), 2, 2 + sqrt(2) (in
+            // increasing order); the first eigenvector is (1, -sqrt(2), 1) / 2 up to its sign.
+            var d = new Array1D<double>(new double[] { 2, 2, 2 });
+            var e = new Array1D<double>(new double[] { 1, 1 });
+            var z = new Array2D<C>(3, 3);
+            BO<double>.V('I', 3, d, e, z, new Array1D<double>(6), out int info);
+            Assert.Equal(0, info);
+            Assert.Equal(2 - System.Math.Sqrt(2), d[0], 12);
+            Assert.Equal(2.0, d[1], 12);
+            Assert.Equal(2 + System.Math.Sqrt(2), d[2], 12);
+            Assert.Equal(0.5, System.Math.Abs(z[0, 0].Re), 12);
+            Assert.Equal(System.Math.Sqrt(0.5), System.Math.Abs(z[1, 0].Re), 12);
+            Assert.True(z[0, 0].Re * z[1, 0].Re < 0);
+            Assert.Equal(0.0, z[1, 0].Im, 12);
+        }
+
+        [Fact]
+        public void SecularEquationRootsLieBetweenThePoles()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // The roots of 1 + rho * sum(z(j)^2 / (d(j) - x)) = 0 for d = (0, 1, 2), z = (1, 1, 1) /
+            // sqrt(3), rho = 1: one in each of (0, 1), (1, 2) and (2, 3), and they sum to the
+            // trace of diag(d) + rho z z', 3 + 1 = 4.
+            var d = new Array1D<double>(new double[] { 0, 1, 2 });
+            double c = 1 / System.Math.Sqrt(3);
+            var z = new Array1D<double>(new[] { c, c, c });
+            double sum = 0;
+            for (int i = 1; i <= 3; i++)
+            {
+                BO<double>.O(3, i, d, z, new Array1D<double>(3), 1.0, out double root, out int info);
+                Assert.Equal(0, info);
+                Assert.True(root > i - 1 && root < i);
+                double f = 1.0;
+                for (int j = 0; j < 3; j++)
+                    f += z[j] * z[j] / (d[j] - root);
+                Assert.Equal(0.0, f, 10);
+                sum += root;
+            }
+            Assert.Equal(4.0, sum, 12);
+        }
+
+        [Fact]
+        public void SymmetricEigenvaluesByDivideAndConquer()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // tridiag(1, 2, 1) of order 30 has the eigenvalues 2 + 2 cos(k pi / 31), k = 1..30,
+            // and eigenvector k has the entries sin(i k pi / 31) up to scale. Order 30 is above the
+            // block size 25 of the divide and conquer, so the halves are merged.
+            const int n = 30;
+            var a = new Array2D<double>(n, n);
+            for (int i = 0; i < n; i++)
+            {
+                a[i, i] = 2;
+                if (i > 0) a[i, i - 1] = a[i - 1, i] = 1;
+            }
+            var w = new Array1D<double>(n);
+            int lwork = 1 + 6 * n + 2 * n * n, liwork = 3 + 5 * n;
+            BO<double>.O('V', MatrixTriangle.Lower, n, a, w, new Array1D<double>(lwork), lwork, new Array1D<int>(liwork), liwork, out int info);
+            Assert.Equal(0, info);
+            for (int k = 1; k <= n; k++)
+                Assert.Equal(2 + 2 * System.Math.Cos((n + 1 - k) * System.Math.PI / (n + 1)), w[k - 1], 12);
+            // The first eigenvector (smallest eigenvalue, k = 30): entries in the ratio sin(30 i pi / 31).
+            double ratio = a[1, 0] / a[0, 0];
+            Assert.Equal(System.Math.Sin(2 * 30 * System.Math.PI / 31) / System.Math.Sin(30 * System.Math.PI / 31), ratio, 10);
+        }
+
+        [Fact]
+        public void SymmetricIndefiniteConditionOfADiagonalMatrix()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // A = diag(2, -4, 1): |A|_1 = 4 and |inv(A)|_1 = 1, so rcond = 1/4.
+            var a = new Array2D<double>(new double[] { 2, 0, 0, 0, -4, 0, 0, 0, 1 }, 0, 3);
+            var ipiv = new Array1D<int>(3);
+            BO<double>.O(MatrixTriangle.Upper, 3, a, ipiv, new Array1D<double>(3 * 64), 3 * 64, out int info);
+            BO<double>.O(MatrixTriangle.Upper, 3, a, ipiv, 4.0, out double rcond, new Array1D<double>(6), new Array1D<int>(3), out info);
+            Assert.Equal(0, info);
+            Assert.Equal(0.25, rcond, 12);
+        }
+
+        [Fact]
+        public void ComplexDivideAndConquerKeepsTheReductionMatrix()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // tridiag(1, 2, 1) of order 30 with the unitary Q = diag(i^r) of a reduction given on
+            // entry (compz 'V'): the eigenvalues are 2 + 2 cos(k pi / 31), and the vectors come back
+            // as Q times the real ones, so row 1 over row 0 of the first is i sin(60 pi/31) / sin(30 pi/31).
+            const int n = 30;
+            var d = new Array1D<double>(n);
+            var e = new Array1D<double>(n - 1);
+            var q = new Array2D<C>(n, n);
+            C phase = 1;
+            for (int r = 0; r < n; r++)
+            {
+                d[r] = 2;
+                if (r < n - 1) e[r] = 1;
+                q[r, r] = phase;
+                phase = phase * I;
+            }
+            int lwork = n * n, lrwork = 3 * n + 2 * n * 5 + 4 * n * n + 1, liwork = 6 * n + 5 * n * 5 + 6;
+            BO<double>.O('V', n, d, e, q, new Array1D<C>(lwork), lwork, new Array1D<double>(lrwork), lrwork,
+                new Array1D<int>(liwork), liwork, out int info);
+            Assert.Equal(0, info);
+            for (int k = 1; k <= n; k++)
+                Assert.Equal(2 + 2 * System.Math.Cos((n + 1 - k) * System.Math.PI / (n + 1)), d[k - 1], 12);
+            C ratio = q[1, 0] / q[0, 0];
+            Assert.Equal(0.0, ratio.Re, 10);
+            Assert.Equal(System.Math.Sin(60 * System.Math.PI / 31) / System.Math.Sin(30 * System.Math.PI / 31), ratio.Im, 10);
+        }
+    }
+}
