@@ -67,6 +67,8 @@ Public Class BravatroAnalysisTests
         ' The output window sets the lines per table (ReportPrinter.ConfigureOutputForm); 0 would
         ' never end a page.
         ReportSettings.LayoutSettings.MaxCount = 100
+        ' A new document: its first heading starts a page with the report title.
+        ReportSettings.LayoutSettings.CurrentCount = 0
         Using panel As New BRAVATRO.PanelFrm()
             run(panel)
         End Using
@@ -89,5 +91,42 @@ Public Class BravatroAnalysisTests
         Dim text = ReportText(Sub(panel) lp.Run(361, Cells(10), panel))
         Assert.Contains(vbTab & vbTab & "22", text)
         Assert.Contains(vbTab & "8" & vbTab & "20", text)
+    End Sub
+
+    <Fact>
+    Public Sub MixedIntegerProgramReportTotalsTheObjective()
+        ' Integer solution x = 4, y = 1 with objective coefficients 3 and 2: 4 * 3 + 1 * 2 = 14;
+        ' constraint 2x + y reaches 9.
+        Dim milp As New BRAVATRO.MILPcode()
+        Dim constraint = Record(0, 2, 1)
+        constraint.Status = 1 : constraint.Constant = 9 : constraint.Id = 1
+        SetField(milp, "Results", New Context.DataRecord2() {Nothing, constraint, Record(0, 3, 2), Record(0, 4, 1)})
+        SetField(milp, "NumConstraints", 1) : SetField(milp, "LastRow", 1) : SetField(milp, "NumVars", 2)
+        SetField(milp, "ObjectiveRow", 2) : SetField(milp, "SolutionRow", 3)
+        SetField(milp, "VarNames", New String() {"", "x", "y"})
+        SetField(milp, "VarTypes", New Integer() {0, 4, 4})
+        SetField(milp, "Formats", New String() {"", "0", "0"})
+        SetField(milp, "RulerStops", New PlotData.RulerType(4) {})
+        SetField(milp, "Section2", Report("Mixed integer program"))
+        Dim text = ReportText(Sub(panel) milp.Run(362, Cells(10), panel))
+        Assert.Contains(vbTab & vbTab & vbTab & "14", text)
+        Assert.Contains(vbTab & "9" & vbTab & "9", text)
+    End Sub
+
+    <Fact>
+    Public Sub QuadraticProgramReportGivesEachConstraintItsValue()
+        ' Solution (gPlt row) x = 3, y = 4; constraint x + 2y with right side 12 reaches 11.
+        Dim qp As New BRAVATRO.QPcode()
+        Dim constraint = Record(0, 1, 2)
+        constraint.gStdUS = 1 : constraint.gResid = 12 : constraint.Lb = "c1"
+        SetField(qp, "QPCrx", New Context.DataRecord2() {Nothing, constraint, Record(0, 3, 4)})
+        SetField(qp, "Savg", 1) : SetField(qp, "NC", 2) : SetField(qp, "gPlt", 2) : SetField(qp, "MatDim", 2)
+        SetField(qp, "GMatrix", New Double(,) {{0, 0, 0}, {0, 1, 0.5}, {0, 0.5, 3}})
+        SetField(qp, "VarLb", New String() {"", "x", "y"})
+        SetField(qp, "NumFormats", New String() {"", "0", "0"})
+        SetField(qp, "RulerStops", New PlotData.RulerType(4) {})
+        SetField(qp, "Section2", Report("Quadratic program"))
+        Dim text = ReportText(Sub(panel) qp.Run(363, Cells(10), panel))
+        Assert.Contains(vbTab & "12" & vbTab & "11", text)
     End Sub
 End Class
