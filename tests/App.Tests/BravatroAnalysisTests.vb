@@ -129,4 +129,30 @@ Public Class BravatroAnalysisTests
         Dim text = ReportText(Sub(panel) qp.Run(363, Cells(10), panel))
         Assert.Contains(vbTab & "12" & vbTab & "11", text)
     End Sub
+
+    ' The series 1, 2, 3, 4, 5 about its mean 3: c0 = 10 / 5 = 2, c1 = 4 / 5, c2 = -1 / 5, so
+    ' r1 = 0.4 and r2 = -0.1; Ljung-Box Q(1) = 5 * 7 * 0.16 / 4 = 1.4, Q(2) = 1.4 + 35 * 0.01 / 3.
+    Private Shared ReadOnly Series As Double() = {0, 1, 2, 3, 4, 5}
+
+    <Fact>
+    Public Sub ArimaAutocorrelationsAndLjungBox()
+        Dim arima As New BRAVATRO.ARIMA11()
+        SetField(arima, "InputSeries", Series) : SetField(arima, "MeanAccumulator", 3.0) : SetField(arima, "DataLength", 5)
+        RunSteps(arima, "ComputeAutocorrelations")
+        Dim r = CType(GetField(arima, "LagWeights"), Double())
+        Dim q = CType(GetField(arima, "CorrectionVector"), Double())
+        Assert.Equal(0.4, r(1), 12) : Assert.Equal(-0.1, r(2), 12)
+        Assert.Equal(1.4, q(1), 12) : Assert.Equal(1.4 + 0.35 / 3, q(2), 12)
+    End Sub
+
+    <Fact>
+    Public Sub CorrelogramAutocorrelationsAndLjungBox()
+        Dim report As New CorrelogramReport()
+        SetField(report, "Abscissas2", Series) : SetField(report, "Mean", 3.0) : SetField(report, "SeriesLength", 5)
+        RunSteps(report, "ComputeCorrelations")
+        Dim r = CType(GetField(report, "Correlations"), Double())
+        Dim q = CType(GetField(report, "Intercepts"), Double())
+        Assert.Equal(0.4, r(1), 12) : Assert.Equal(-0.1, r(2), 12)
+        Assert.Equal(1.4, q(1), 12) : Assert.Equal(1.4 + 0.35 / 3, q(2), 12)
+    End Sub
 End Class
