@@ -155,4 +155,30 @@ Public Class BravatroAnalysisTests
         Assert.Equal(0.4, r(1), 12) : Assert.Equal(-0.1, r(2), 12)
         Assert.Equal(1.4, q(1), 12) : Assert.Equal(1.4 + 0.35 / 3, q(2), 12)
     End Sub
+
+    <Fact>
+    Public Sub DescriptiveTableSplitsIntoOneTablePerLayer()
+        ' Two groups (rows) by two variables (columns) with two statistics (layers) stacked as
+        ' row (group - 1) * 2 + statistic; one table per statistic keeps groups by variables.
+        Dim d As ResultTypes.TableData
+        d.Allocate(2, 2, 2)
+        For row = 1 To 4
+            For col = 1 To 2
+                d.Cells(row, col).Text = row & "," & col
+            Next
+        Next
+        Dim e As ResultTypes.ReportOptions
+        e.NoteContents = BRAVATRO.Enums._TableContents.Stats
+        e.TitleContents = BRAVATRO.Enums._TableContents.Group1
+        e.LabelContents = BRAVATRO.Enums._TableContents.Data
+        e.ValueLocation = BRAVATRO.Enums._ItemLoc.Row
+        e.LabelLocation = BRAVATRO.Enums._ItemLoc.Column
+        e.TitleLocation = BRAVATRO.Enums._ItemLoc.Table
+        Dim split = GetType(BRAVATRO.DescTables11).GetMethod("SplitTablesByGroup", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Dim tables = CType(split.Invoke(New BRAVATRO.DescTables11(), New Object() {d, e}), ResultTypes.TableCollection)
+        Assert.Equal(2, tables.Count)
+        ' The second statistic of group 2, variable 1 is stacked row 4.
+        Assert.Equal("4,1", tables.Tables(2).Cells(2, 1).Text)
+        Assert.Equal("1,2", tables.Tables(1).Cells(1, 2).Text)
+    End Sub
 End Class
