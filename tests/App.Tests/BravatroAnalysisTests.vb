@@ -72,7 +72,10 @@ Public Class BravatroAnalysisTests
         Using panel As New BRAVATRO.PanelFrm()
             run(panel)
         End Using
-        Return frm.textControl1.Text
+        Dim text = frm.textControl1.Text
+        ReportSettings.EditorHost = Nothing
+        frm.Dispose()
+        Return text
     End Function
 
     <Fact>
