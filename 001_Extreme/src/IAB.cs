@@ -201,6 +201,12 @@ namespace Extreme
             report.ModelStatus = status;
             if (status == OptimizationModelStatus.Optimal)
             {
+                // The basic values are computed afresh from the final basis.
+                if (m > 0)
+                {
+                    basis.Refactor();
+                    ComputeBasicValues();
+                }
                 DenseVector x = Vector.Create(size);
                 for (int j = 0; j < size; j++)
                     if (states[j] != OR.O)
@@ -234,8 +240,9 @@ namespace Extreme
         /// </summary>
         void Refactor()
         {
-            basis.Refactor();
-            if (basis.get_V())
+            if (m > 0)
+                basis.Refactor();
+            if (m > 0 && basis.get_V())
             {
                 basis.AB();
                 for (int j = 0; j < states.Length; j++)

@@ -52,7 +52,7 @@ namespace Extreme
 
         /// <summary>
         /// Reorders the basic positions after a factorization whose column permutation is
-        /// <paramref name="columnPermutation"/>: position k takes the variable of position q[k].
+        /// <paramref name="columnPermutation"/>: the variable at position k moves to position q[k].
         /// </summary>
         protected void FB(Permutation columnPermutation)
         {
@@ -61,8 +61,8 @@ namespace Extreme
             double[] oldWeights = (double[])w.Clone();
             for (int k = 0; k < head.Length; k++)
             {
-                head[k] = oldHead[columnPermutation[k]];
-                w[k] = oldWeights[columnPermutation[k]];
+                head[columnPermutation[k]] = oldHead[k];
+                w[columnPermutation[k]] = oldWeights[k];
             }
         }
 

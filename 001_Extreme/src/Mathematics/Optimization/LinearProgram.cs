@@ -7,11 +7,10 @@ namespace Extreme.Mathematics.Optimization
 {
     /// <summary>
     /// A linear program: a linear objective in variables with bounds, minimized or maximized
-    /// subject to linear constraints. <see cref="Solve"/> uses the two-phase simplex method.
+    /// subject to linear constraints. <see cref="Solve"/> uses the revised simplex method.
     /// </summary>
     public class LinearProgram
     {
-        const double Tolerance = 1e-9;
         // The revised simplex method factorizes its basis anew after alj + m / alk updates
         // (m rows).
         internal const int alj = 50, alk = 10;
@@ -118,8 +117,8 @@ namespace Extreme.Mathematics.Optimization
         /// Solves the linear program and returns the values of the variables in the order they
         /// were added. When there is no optimal solution, <see cref="Status"/> says why and the
         /// values are NaN. The program is first reduced by presolving (empty, singleton and
-        /// forcing rows, fixed and empty columns); the reduced program goes to the simplex
-        /// method and its solution is mapped back.
+        /// forcing rows, fixed and empty columns); the reduced program goes to the revised
+        /// simplex method (<see cref="IAB"/>) and its solution is mapped back.
         /// </summary>
         public Vector Solve()
         {
@@ -154,10 +153,12 @@ namespace Extreme.Mathematics.Optimization
             status = new PresolveAnalyzer(model, postsolve).Analyze();
             if (status == OptimizationModelStatus.Unknown)
             {
-                double[] reduced = Solve(model, out status);
-                if (reduced != null)
+                IAB simplex = new IAB();
+                simplex.set_O(model);
+                status = simplex.dtd();
+                if (status == OptimizationModelStatus.Optimal)
                 {
-                    model.SolutionValues = Vector.Create(reduced);
+                    model.SolutionValues = model.SolutionValues.GetSubvector(0, model.ColumnCount - 1).ToDenseVector();
                     while (postsolve.Count > 0)
                         postsolve.Pop().Undo();
                 }
@@ -171,228 +172,6 @@ namespace Extreme.Mathematics.Optimization
                 optimalValue += variables[j].Cost * x[j];
             }
             return Vector.Create(x);
-        }
-
-        // Solves the (presolved) model: minimize c'x with column bounds and row bounds.
-        static double[] Solve(SparseLinearModel model, out OptimizationModelStatus status)
-        {
-            int n = model.ColumnCount, m = model.RowCount;
-            // Each variable is written as offset + sign * y[column] - y[second], with y >= 0.
-            double[] offset = new double[n];
-            double[] sign = new double[n];
-            int[] column = new int[n];
-            int[] second = new int[n];
-            int columns = 0;
-            for (int j = 0; j < n; j++)
-            {
-                double lower = model.LowerBounds[j], upper = model.UpperBounds[j];
-                second[j] = -1;
-                column[j] = columns++;
-                sign[j] = 1;
-                if (!double.IsNegativeInfinity(lower))
-                    offset[j] = lower;
-                else if (!double.IsPositiveInfinity(upper))
-                {
-                    offset[j] = upper;
-                    sign[j] = -1;
-                }
-                else
-                    second[j] = columns++;
-            }
-
-            double[][] coefficients = new double[m][];
-            for (int i = 0; i < m; i++)
-                coefficients[i] = new double[n];
-            foreach (RowColumnValueTriplet entry in model.ConstraintMatrix.NonzeroComponents)
-                coefficients[entry.Row][entry.Column] = entry.Value;
-
-            List<double[]> rows = new List<double[]>();
-            List<int> senses = new List<int>(); // -1: <=, 0: =, 1: >=
-            List<double> rhs = new List<double>();
-            for (int i = 0; i < m; i++)
-            {
-                double[] row = new double[columns];
-                double shift = 0;
-                double[] a = coefficients[i];
-                for (int j = 0; j < n; j++)
-                {
-                    if (a[j] == 0)
-                        continue;
-                    row[column[j]] += sign[j] * a[j];
-                    if (second[j] >= 0)
-                        row[second[j]] -= a[j];
-                    shift += a[j] * offset[j];
-                }
-                double lower = model.GetRowLowerBound(i), upper = model.GetRowUpperBound(i);
-                if (lower == upper)
-                    AddRow(rows, senses, rhs, row, 0, upper - shift);
-                else
-                {
-                    if (!double.IsPositiveInfinity(upper))
-                        AddRow(rows, senses, rhs, row, -1, upper - shift);
-                    if (!double.IsNegativeInfinity(lower))
-                        AddRow(rows, senses, rhs, (double[])row.Clone(), 1, lower - shift);
-                }
-            }
-            for (int j = 0; j < n; j++)
-            {
-                double lower = model.LowerBounds[j], upper = model.UpperBounds[j];
-                if (!double.IsInfinity(lower) && !double.IsInfinity(upper))
-                {
-                    double[] row = new double[columns];
-                    row[column[j]] = 1;
-                    AddRow(rows, senses, rhs, row, -1, upper - lower);
-                }
-            }
-
-            double[] cost = new double[columns];
-            for (int j = 0; j < n; j++)
-            {
-                cost[column[j]] += sign[j] * model.ObjectiveFunction[j];
-                if (second[j] >= 0)
-                    cost[second[j]] -= model.ObjectiveFunction[j];
-            }
-
-            double[] y = Simplex(rows, senses, rhs, cost, out status);
-            if (y == null)
-                return null;
-            double[] x = new double[n];
-            for (int j = 0; j < n; j++)
-            {
-                x[j] = offset[j] + sign[j] * y[column[j]];
-                if (second[j] >= 0)
-                    x[j] -= y[second[j]];
-            }
-            return x;
-        }
-
-        static void AddRow(List<double[]> rows, List<int> senses, List<double> rhs, double[] row, int sense, double value)
-        {
-            rows.Add(row);
-            senses.Add(sense);
-            rhs.Add(value);
-        }
-
-        // Two-phase simplex on a dense tableau for: minimize cost * y, rows * y (sense) rhs, y >= 0.
-        // Slack columns follow the structural ones, then one artificial column per row.
-        static double[] Simplex(List<double[]> rows, List<int> senses, List<double> rhs, double[] cost, out OptimizationModelStatus status)
-        {
-            int m = rows.Count, n = cost.Length;
-            int slacks = 0;
-            foreach (int sense in senses)
-                if (sense != 0)
-                    slacks++;
-            int artificial = n + slacks, width = artificial + m;
-            double[][] t = new double[m][];
-            int[] basis = new int[m];
-            double scale = 1;
-            for (int i = 0, s = n; i < m; i++)
-            {
-                t[i] = new double[width + 1];
-                Array.Copy(rows[i], t[i], n);
-                if (senses[i] != 0)
-                    t[i][s++] = -senses[i];
-                t[i][width] = rhs[i];
-                if (rhs[i] < 0)
-                    for (int k = 0; k < width + 1; k++)
-                        t[i][k] = -t[i][k];
-                t[i][artificial + i] = 1;
-                basis[i] = artificial + i;
-                scale += Math.Abs(rhs[i]);
-            }
-
-            // Phase I: minimize the sum of the artificial variables.
-            double[] phaseOne = new double[width];
-            for (int k = artificial; k < width; k++)
-                phaseOne[k] = 1;
-            Iterate(t, basis, phaseOne, width);
-            double infeasibility = 0;
-            for (int i = 0; i < m; i++)
-                if (basis[i] >= artificial)
-                    infeasibility += t[i][width];
-            if (infeasibility > Tolerance * scale)
-            {
-                status = OptimizationModelStatus.Infeasible;
-                return null;
-            }
-            // Artificial variables left in the basis at zero are pivoted out where their row allows.
-            for (int i = 0; i < m; i++)
-                if (basis[i] >= artificial)
-                    for (int k = 0; k < artificial; k++)
-                        if (Math.Abs(t[i][k]) > Tolerance)
-                        {
-                            Pivot(t, basis, i, k);
-                            break;
-                        }
-
-            // Phase II: the real costs; artificial columns may no longer enter.
-            double[] phaseTwo = new double[width];
-            Array.Copy(cost, phaseTwo, n);
-            if (!Iterate(t, basis, phaseTwo, artificial))
-            {
-                status = OptimizationModelStatus.Unbounded;
-                return null;
-            }
-            double[] y = new double[n];
-            for (int i = 0; i < m; i++)
-                if (basis[i] < n)
-                    y[basis[i]] = t[i][width];
-            status = OptimizationModelStatus.Optimal;
-            return y;
-        }
-
-        // Pivots until no column below enterLimit has a negative reduced cost (returns true), or an
-        // entering column has no limiting row (unbounded, returns false). Bland's rule avoids cycling.
-        static bool Iterate(double[][] t, int[] basis, double[] cost, int enterLimit)
-        {
-            int m = t.Length, width = cost.Length;
-            while (true)
-            {
-                int enter = -1;
-                for (int k = 0; k < enterLimit && enter < 0; k++)
-                {
-                    double reduced = cost[k];
-                    for (int i = 0; i < m; i++)
-                        reduced -= cost[basis[i]] * t[i][k];
-                    if (reduced < -Tolerance)
-                        enter = k;
-                }
-                if (enter < 0)
-                    return true;
-                int leave = -1;
-                double best = 0;
-                for (int i = 0; i < m; i++)
-                {
-                    if (t[i][enter] <= Tolerance)
-                        continue;
-                    double ratio = t[i][width] / t[i][enter];
-                    if (leave < 0 || ratio < best - Tolerance || (ratio <= best + Tolerance && basis[i] < basis[leave]))
-                    {
-                        leave = i;
-                        best = ratio;
-                    }
-                }
-                if (leave < 0)
-                    return false;
-                Pivot(t, basis, leave, enter);
-            }
-        }
-
-        static void Pivot(double[][] t, int[] basis, int row, int col)
-        {
-            double[] p = t[row];
-            double pivot = p[col];
-            for (int k = 0; k < p.Length; k++)
-                p[k] /= pivot;
-            for (int i = 0; i < t.Length; i++)
-            {
-                double factor = t[i][col];
-                if (i == row || factor == 0)
-                    continue;
-                for (int k = 0; k < p.Length; k++)
-                    t[i][k] -= factor * p[k];
-            }
-            basis[row] = col;
         }
     }
 }

@@ -140,6 +140,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             }
             values = new T[sum];
             rows = new int[sum];
+            nonzeroCount = sum;
         }
 
         /// <summary>
