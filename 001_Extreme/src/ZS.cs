@@ -15,7 +15,7 @@ namespace Extreme
 		// Method to use for solving the equality constrained subproblems.
 		SolveMethod method;
 
-		WS qpInternal;
+		QuadraticProgramData qpInternal;
 
 		// Whether the solver has been initialized.
 		bool initialized;
@@ -69,13 +69,21 @@ namespace Extreme
 		public ZS(QuadraticProgram program)
 			: base(false)
 		{
-			this.qpInternal = new WS(program);
+			this.qpInternal = new QuadraticProgramData(program);
+			// The optimizer evaluates the objective at the initial guess before OnInit runs.
+			inverseSolution = Vector.Create(qpInternal.ColumnCount, qpInternal.amn, true);
+			inverseCost = qpInternal.QuadraticTerms;
+			ObjectiveFunction = Evaluate;
 		}
 
-		internal ZS(WS program)
+		internal ZS(QuadraticProgramData program)
 			: base(false)
 		{
 			this.qpInternal = program;
+			// The optimizer evaluates the objective at the initial guess before OnInit runs.
+			inverseSolution = Vector.Create(qpInternal.ColumnCount, qpInternal.amn, true);
+			inverseCost = qpInternal.QuadraticTerms;
+			ObjectiveFunction = Evaluate;
 		}
 
 		/// <summary>
@@ -120,8 +128,8 @@ namespace Extreme
 		internal KS Reduce()
 		{
 			IAB solver = new IAB();
-			solver.Program = qpInternal.Reduce();
-			OptimizationModelStatus modelStatus = solver.Solve();
+			solver.set_O(qpInternal.O());
+			OptimizationModelStatus modelStatus = solver.dtd();
 			return (KS)solver.SolutionReport;
 		}
 
@@ -137,8 +145,8 @@ namespace Extreme
 		{
 			base.OnInit();
 
-			variableCount = qpInternal.VariableCount;
-			equalityConstraintCount = qpInternal.EqualityCount;
+			variableCount = qpInternal.ColumnCount;
+			equalityConstraintCount = qpInternal.RowCount;
 
 			// See whether we first need to reduce the problem. This may take a while.
 			bool onlyEqualities = !initialized;
@@ -152,8 +160,8 @@ namespace Extreme
 				{
 					// Each variable starts at its lower bound if that is finite, otherwise at its
 					// upper bound, otherwise at zero.
-					if (Elementary.IsFinite(qpInternal.lb[i])) currentPoint[i] = qpInternal.lb[i];
-					else if (Elementary.IsFinite(qpInternal.ub[i])) currentPoint[i] = qpInternal.ub[i];
+					if (Elementary.IsFinite(qpInternal.amo[i])) currentPoint[i] = qpInternal.amo[i];
+					else if (Elementary.IsFinite(qpInternal.amp[i])) currentPoint[i] = qpInternal.amp[i];
 				}
 
 				// No need to create an initial feasible point, since one
@@ -172,10 +180,10 @@ namespace Extreme
 				if (equalityConstraintCount > 0)
 				{
 					DenseVector residuals = Vector.Create(equalityConstraintCount);
-					if (qpInternal.E == null)
-						qpInternal.A.AddProductToVector(1, currentPoint, TransposeOperation.None, 0, residuals);
+					if (qpInternal.amu == null)
+						qpInternal.amt.AddProductToVector(1, currentPoint, TransposeOperation.None, 0, residuals);
 					else
-						qpInternal.E.AddProductToVector(1, currentPoint, TransposeOperation.Transpose, 0, residuals);
+						qpInternal.amu.AddProductToVector(1, currentPoint, TransposeOperation.Transpose, 0, residuals);
 
 					// Use the bounds of the equality constraints to detect possible incompatibilities
 					for (int i = 0; i < equalityConstraintCount; i++)
@@ -184,8 +192,8 @@ namespace Extreme
 						// variableCount + i, so the residual's lower limit comes from the stored
 						// upper bound. For example, a stored ub of 3 gives a residual lower limit
 						// of -3.
-						double lb = -qpInternal.ub[variableCount + i];
-						double ub = -qpInternal.lb[variableCount + i];
+						double lb = -qpInternal.amp[variableCount + i];
+						double ub = -qpInternal.amo[variableCount + i];
 
 						if (Elementary.IsFinite(lb) && residuals[i] - lb < 0
 							|| Elementary.IsFinite(ub) && ub - residuals[i] < 0)
@@ -204,10 +212,10 @@ namespace Extreme
 					{
 						// Clamping to the lower bound first and then the upper bound means the
 						// upper bound wins if lb > ub.
-						if (Elementary.IsFinite(qpInternal.lb[i]))
-							currentPoint[i] = Math.Max(qpInternal.lb[i], currentPoint[i]);
-						if (Elementary.IsFinite(qpInternal.ub[i]))
-							currentPoint[i] = Math.Min(qpInternal.ub[i], currentPoint[i]);
+						if (Elementary.IsFinite(qpInternal.amo[i]))
+							currentPoint[i] = Math.Max(qpInternal.amo[i], currentPoint[i]);
+						if (Elementary.IsFinite(qpInternal.amp[i]))
+							currentPoint[i] = Math.Min(qpInternal.amp[i], currentPoint[i]);
 					}
 				}
 			}
@@ -231,12 +239,15 @@ namespace Extreme
 				currentPoint = result.Result.GetSubvector(0, variableCount - 1).AsDenseVector();
 			}
 
+			// The iterations move the optimizer's extremum, which the report gives at the end.
+			currentPoint = (DenseVector)currentPoint.CopyTo(Extremum);
+
 			// Only the initialization of the active set here.
 			if (!initialized)
 			{
 				activeInverseCost = new TS(qpInternal);
-				inverseSolution = Vector.Create(variableCount, qpInternal.q, true);
-				inverseCost = qpInternal.Q;
+				inverseSolution = Vector.Create(variableCount, qpInternal.amn, true);
+				inverseCost = qpInternal.QuadraticTerms;
 				terms = Vector.Create(variableCount);
 			}
 
@@ -280,7 +291,7 @@ namespace Extreme
 
 		internal void Clean()
 		{
-			qpInternal.Clean();
+			qpInternal.V();
 			Vector mult = InitialGuess.SetToZero();
 			if (activeInverseCost != null)
 				activeInverseCost.Clean();
@@ -301,7 +312,7 @@ namespace Extreme
 
 				// But find most negative Lagrange Multiplier
 				double val = multipliers[i];
-				// Multipliers of constraints active at their lower side have the opposite sign
+				// Multipliers of constraints active at their upper side have the opposite sign
 				// convention, so the sign is flipped before comparing.
 				if (activeInverseCost.GreaterThanBound(i)) val = -val;
 				if (val < minmult)
@@ -423,7 +434,7 @@ namespace Extreme
 		internal double Evaluate(Vector point)
 		{
 			// Objective: c0 + q'x + 0.5 x'Qx.
-			return qpInternal.c0 + point.DotProduct(inverseSolution)
+			return qpInternal.amm + point.DotProduct(inverseSolution)
 				+ 0.5 * point.DotProduct(inverseCost * point);
 		}
 
@@ -523,7 +534,7 @@ namespace Extreme
 
 				qr.TrimmedUpperTriangularFactor.Solve(mult, true);
 				// QR pivots columns, so multipliers are permuted back to active-set order.
-				mult.Permute(qr.ColumnPermutation);
+				mult.Permute(qr.ColumnPermutation, false);
 			}
 		}
 
@@ -542,7 +553,7 @@ namespace Extreme
 			if (QF.RowCount < 200 || !QF.IsSparse)
 			{
 				Matrix M2 = Matrix.Create(n + k, n + k);
-				Matrix Md = QF.CopyTo(M2);
+				Matrix Md = QF.CopyTo(M2.GetSubmatrix(0, n - 1, 0, n - 1));
 				if (k > 0)
 				{
 					// Lower left block
@@ -574,7 +585,7 @@ namespace Extreme
 			Vector r2 = Button_FT.GetSubvector(0, n - 1).CopyTo(r);
 			if (k > 0)
 			{
-				Vector mult2 = Button_FT.GetSubvector(n, n + k - 1).CopyTo(mult);
+				Vector mult2 = Button_FT.GetSubvector(n, n + k - 1).CopyTo(mult, 0);
 			}
 
 			// The solution gives the step with the opposite sign, so it is negated to point
@@ -680,7 +691,7 @@ namespace Extreme
 					Vector r2 = Button_FT.GetSubvector(0, n - 1).CopyTo(r);
 					if (k > 0)
 					{
-						Vector mult2 = Button_FT.GetSubvector(n, n + k - 1).CopyTo(mult);
+						Vector mult2 = Button_FT.GetSubvector(n, n + k - 1).CopyTo(mult, 0);
 					}
 				}
 

@@ -49,5 +49,32 @@ namespace Extreme.Tests
             lp.Solve();
             Assert.Equal(OptimizationModelStatus.Unbounded, lp.Status);
         }
+
+        [Fact]
+        public void ActiveSetTakesTheRowThatBlocksTheStep()
+        {
+            // x, y >= 0 and x + y <= 2 (constraint 2). At (0, 0) a gradient (1, -2) presses x
+            // against its lower bound only; from there the step (2, 1) meets the row after 2/3.
+            var qp = new QuadraticProgram(Matrix.Create(new double[,] { { 2, 0 }, { 0, 2 } }));
+            qp.AddVariable("x", -4);
+            qp.AddVariable("y", -2);
+            qp.AddLinearConstraint("c", Vector.Create(1.0, 1.0), ConstraintType.LessThanOrEqual, 2);
+            var active = new TS(new QuadraticProgramData(qp));
+            active.Init(Vector.Create(0.0, 0.0), Vector.Create(1.0, -2.0));
+            Assert.Equal(1, active.ActiveCount);
+            Assert.False(active.GreaterThanBound(0));
+            active.Remove(0);
+
+            int add;
+            bool decreasing;
+            double step = active.GetNextPosition(Vector.Create(0.0, 0.0), Vector.Create(2.0, 1.0), out add, out decreasing);
+            Assert.Equal(2.0 / 3.0, step, 12);
+            Assert.Equal(2, add);
+            Assert.False(decreasing);
+            active.Insert(add, decreasing);
+            Assert.True(active.GreaterThanBound(0));
+            Assert.Equal(2, active.Vector[0]);
+            Assert.Equal(1, active.ColumnSpaceBasis[1, 0]);
+        }
     }
 }

@@ -10,7 +10,7 @@ namespace Extreme.Mathematics.LinearAlgebra
     /// row-major order rows and columns change places in that formula.
     /// </summary>
     [Serializable]
-    public class DenseMatrix : Matrix, IDoubleStorage
+    public partial class DenseMatrix : Matrix, IDoubleStorage
     {
         private Array2D<double> storage;
 
