@@ -365,7 +365,7 @@ namespace Extreme
                 double residual;
                 OR leavingState;
                 int r = pricing.Z(brl, brs, brt, false, out residual, out leavingState);
-                if (r < 0 || Math.Abs(residual) <= PrimalTolerance * (1 + Math.Abs(brl[r])))
+                if (r < 0 || Math.Abs(residual) <= PrimalTolerance * (1 + Math.Abs(leavingState == OR.BB ? brs[r] : brt[r])))
                     return OptimizationModelStatus.Optimal;
 
                 SparseVector row = PivotRow(r);
