@@ -246,8 +246,22 @@ namespace Extreme
             {
                 basis.AB();
                 for (int j = 0; j < states.Length; j++)
-                    if (states[j] == OR.AB && brg[j] == brh[j])
+                {
+                    if (states[j] != OR.AB)
+                        continue;
+                    if (brg[j] == brh[j])
                         states[j] = OR.Z;
+                    else if (double.IsNegativeInfinity(brg[j]))
+                    {
+                        if (double.IsPositiveInfinity(brh[j]))
+                        {
+                            brg[j] = -ArtificialBound;
+                            brh[j] = ArtificialBound;
+                        }
+                        else
+                            states[j] = OR.BB;
+                    }
+                }
                 basis.Refactor();
             }
             ComputeReducedCosts();

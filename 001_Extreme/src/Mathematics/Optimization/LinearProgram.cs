@@ -158,7 +158,8 @@ namespace Extreme.Mathematics.Optimization
                 status = simplex.dtd();
                 if (status == OptimizationModelStatus.Optimal)
                 {
-                    model.SolutionValues = model.SolutionValues.GetSubvector(0, model.ColumnCount - 1).ToDenseVector();
+                    DenseVector values = model.SolutionValues;
+                    model.SolutionValues = Vector.Create(model.ColumnCount, i => values[i]);
                     while (postsolve.Count > 0)
                         postsolve.Pop().Undo();
                 }
