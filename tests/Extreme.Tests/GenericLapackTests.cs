@@ -251,5 +251,35 @@ namespace Extreme.Tests
             Assert.Equal(0.0, ratio.Re, 10);
             Assert.Equal(System.Math.Sin(60 * System.Math.PI / 31) / System.Math.Sin(30 * System.Math.PI / 31), ratio.Im, 10);
         }
+
+        [Fact]
+        public void BidiagonalSingularValuesByDivideAndConquer()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // The upper bidiagonal matrix of order 30 with ones on both diagonals has the singular
+            // values 2 cos(k pi / 61), k = 1..30. Blocks of at most 6 rows are solved by QR
+            // iteration and merged by the secular equation.
+            const int n = 30;
+            var d = new Array1D<double>(n);
+            var e = new Array1D<double>(n);
+            for (int i = 0; i < n; i++) { d[i] = 1; e[i] = 1; }
+            // u and vt start as the identity (as the bidiagonal SVD driver sets them).
+            var u = new Array2D<double>(n, n);
+            var vt = new Array2D<double>(n, n);
+            for (int i = 0; i < n; i++) u[i, i] = vt[i, i] = 1;
+            BO<double>.V(n, 0, d, e, u, vt, 6, new Array1D<int>(8 * n), new Array1D<double>(3 * n * n + 2 * n), out int info);
+            Assert.Equal(0, info);
+            var s = (double[])d.Values.Clone();
+            System.Array.Sort(s);
+            for (int k = 1; k <= n; k++)
+                Assert.Equal(2 * System.Math.Cos(k * System.Math.PI / 61), s[n - k], 12);
+            // B v1 = s1 u1 for the first pair of vectors.
+            int top = System.Array.IndexOf(d.Values, s[n - 1]);
+            for (int i = 0; i < n; i++)
+            {
+                double bv = vt[top, i] + (i < n - 1 ? vt[top, i + 1] : 0);
+                Assert.Equal(s[n - 1] * u[i, top], bv, 10);
+            }
+        }
     }
 }
