@@ -281,5 +281,34 @@ namespace Extreme.Tests
                 Assert.Equal(s[n - 1] * u[i, top], bv, 10);
             }
         }
+
+        [Fact]
+        public void ComplexSchurFormByMultishiftQR()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // The Hessenberg matrix tridiag(i, 2, -i) of order 100 is Hermitian with the
+            // eigenvalues 2 + 2 cos(k pi / 101). Order 100 is above the crossover 75, so the
+            // multishift QR with aggressive early deflation runs.
+            const int n = 100;
+            var h = new Array2D<C>(n, n);
+            for (int i = 0; i < n; i++)
+            {
+                h[i, i] = 2;
+                if (i > 0) { h[i, i - 1] = I; h[i - 1, i] = -I; }
+            }
+            var w = new Array1D<C>(n);
+            var z = new Array2D<C>(n, n);
+            BO<double>.Z('S', 'I', n, 1, n, h, w, z, new Array1D<C>(10 * n), 10 * n, out int info);
+            Assert.Equal(0, info);
+            var re = new double[n];
+            for (int i = 0; i < n; i++)
+            {
+                Assert.Equal(0.0, w[i].Im, 10);
+                re[i] = w[i].Re;
+            }
+            System.Array.Sort(re);
+            for (int k = 1; k <= n; k++)
+                Assert.Equal(2 + 2 * System.Math.Cos((n + 1 - k) * System.Math.PI / (n + 1)), re[k - 1], 10);
+        }
     }
 }
