@@ -105,7 +105,7 @@ namespace Extreme
                     lwkopt = 1;
                     if (lwork != -1)
                     {
-                        O(wantT, wantZ, n, ilo, ihi, h, w, iloz, ihiz, z, out info);
+                        ZLAHQR(wantT, wantZ, n, ilo, ihi, h, w, iloz, ihiz, z, out info);
                     }
                 }
                 else
@@ -146,7 +146,7 @@ namespace Extreme
                     nsr = Math.Max(2, nsr - (nsr % 2));
 
                     // ==== Workspace query for the deflation routine ====
-                    O(wantT, wantZ, n, ilo, ihi, nwr + 1, h, iloz, ihiz, z, out ls, out ld, w, h, n, h, n, h, work, -1);
+                    V(wantT, wantZ, n, ilo, ihi, nwr + 1, h, iloz, ihiz, z, out ls, out ld, w, h, n, h, n, h, work, -1);
 
                     // ==== Optimal workspace ====
                     lwkopt = Math.Max(3 * nsr / 2, (int)work[0].Re);
@@ -278,7 +278,7 @@ namespace Extreme
                         nve = n - nw - kwv;
 
                         // ==== Aggressive early deflation ====
-                        O(
+                        V(
                             wantT, wantZ, n, ktop, kbot + 1,
                             nw,
                             h,
@@ -321,7 +321,7 @@ namespace Extreme
                                     ks = kbot - ns + 1;
                                     kt = n - ns;
                                     O(MatrixTriangle.Both, ns, ns, h.From(ks, ks), h.From(kt, 0));
-                                    O(false, false, ns, 1, ns, h.From(kt, 0), w.From(ks), 1, 1, zdum, out inf);
+                                    ZLAHQR(false, false, ns, 1, ns, h.From(kt, 0), w.From(ks), 1, 1, zdum, out inf);
                                     // INF counts the leading eigenvalues that failed to converge.
                                     // Skip them, because only the entries from KS + INF onward are
                                     // valid.
@@ -523,7 +523,7 @@ namespace Extreme
             {
                 // ==== Workspace for the Hessenberg reduction, the unitary update ====
                 // ==== and the Schur factorization of the window ====
-                O(jw, 1, jw - 1, t, work, work, -1, out info);
+                ZGEHRD(jw, 1, jw - 1, t, work, work, -1, out info);
                 lwk1 = (int)work[0].Re;
                 V(MatrixOperationSide.Right, TransposeOperation.None, jw, jw, 1, jw - 1, t, work, v, work, -1, out info);
                 lwk2 = (int)work[0].Re;
@@ -557,7 +557,7 @@ namespace Extreme
             // ==== Machine constants for deflation ====
             safmin = DLAMCH('S');
             safmax = 1 / safmin;
-            O(ref safmin, ref safmax);
+            Ignore(ref safmin, ref safmax);
             ulp = DLAMCH('P');
             // The absolute deflation threshold scales with N. It keeps tiny entries from being
             // judged relative to a zero diagonal.
@@ -613,7 +613,7 @@ namespace Extreme
             }
             else
             {
-                O(true, true, jw, 1, jw, t, sh.From(kwtop), 1, jw, v, out infqr);
+                ZLAHQR(true, true, jw, 1, jw, t, sh.From(kwtop), 1, jw, v, out infqr);
             }
 
             // ==== Deflation detection loop ====
@@ -708,7 +708,7 @@ namespace Extreme
                         i++;
                     }
                     alpha = work[0];
-                    V(ns, ref alpha, (ArraySlice<DoubleComplex>)work.From(1), out tau);
+                    ZLARFG(ns, ref alpha, (ArraySlice<DoubleComplex>)work.From(1), out tau);
                     work[0] = DoubleComplex.One;
 
                     // Clear the stale lower part of T below the subdiagonal before applying the
@@ -718,7 +718,7 @@ namespace Extreme
                     ZLARF(MatrixOperationSide.Left, ns, jw, (ArraySlice<DoubleComplex>)work, DoubleComplex.Conjugate(tau), t, work.From(jw));
                     ZLARF(MatrixOperationSide.Right, ns, ns, (ArraySlice<DoubleComplex>)work, tau, t, work.From(jw));
                     ZLARF(MatrixOperationSide.Right, jw, ns, (ArraySlice<DoubleComplex>)work, tau, v, work.From(jw));
-                    O(jw, 1, ns, t, work, work.From(jw), lwork - jw, out info);
+                    ZGEHRD(jw, 1, ns, t, work, work.From(jw), lwork - jw, out info);
                 }
 
                 // ==== Copy updated reduced window into place ====

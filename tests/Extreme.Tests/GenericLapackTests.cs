@@ -310,5 +310,27 @@ namespace Extreme.Tests
             for (int k = 1; k <= n; k++)
                 Assert.Equal(2 + 2 * System.Math.Cos((n + 1 - k) * System.Math.PI / (n + 1)), re[k - 1], 10);
         }
+
+        [Fact]
+        public void DoubleComplexMultishiftQREigenvalues()
+        {
+            // The same Hermitian tridiag(i, 2, -i) of order 100 through the double complex
+            // multishift QR (ZLAQR0 on DoubleComplex): eigenvalues 2 + 2 cos(k pi / 101).
+            const int n = 100;
+            var h = new Array2D<DoubleComplex>(n, n);
+            for (int i = 0; i < n; i++)
+            {
+                h[i, i] = 2;
+                if (i > 0) { h[i, i - 1] = new DoubleComplex(0, 1); h[i - 1, i] = new DoubleComplex(0, -1); }
+            }
+            var w = new Array1D<DoubleComplex>(n);
+            RQ.O(false, false, n, 1, n, h, w, 1, n, new Array2D<DoubleComplex>(1, 1), new Array1D<DoubleComplex>(10 * n), 10 * n, out int info);
+            Assert.Equal(0, info);
+            var re = new double[n];
+            for (int i = 0; i < n; i++) re[i] = w[i].Re;
+            System.Array.Sort(re);
+            for (int k = 1; k <= n; k++)
+                Assert.Equal(2 + 2 * System.Math.Cos((n + 1 - k) * System.Math.PI / (n + 1)), re[k - 1], 10);
+        }
     }
 }
