@@ -332,5 +332,58 @@ namespace Extreme.Tests
             for (int k = 1; k <= n; k++)
                 Assert.Equal(2 + 2 * System.Math.Cos((n + 1 - k) * System.Math.PI / (n + 1)), re[k - 1], 10);
         }
+
+        [Fact]
+        public void ComplexGeneralizedSingularValuesAreTheSingularValues()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // A = [1 i; 0 2] (by columns), B = I: the pairs alpha/beta are the singular values of
+            // A B^-1 = A. A^H A = [1 i; -i 5] has the eigenvalues 3 +- sqrt(5).
+            var a = new Array2D<C>(new C[] { 1, 0, I, 2 }, 0, 2);
+            var b = new Array2D<C>(new C[] { 1, 0, 0, 1 }, 0, 2);
+            var alpha = new Array1D<double>(2);
+            var beta = new Array1D<double>(2);
+            var none = new Array2D<C>(1, 1);
+            BO<double>.O('N', 'N', 'N', 2, 2, 2, out int k, out int l, a, b, alpha, beta, none, none, none,
+                new Array1D<C>(10), new Array1D<double>(4), new Array1D<int>(2), out int info);
+            Assert.Equal(0, info);
+            Assert.Equal(0, k);
+            Assert.Equal(2, l);
+            var ratios = new[] { alpha[0] / beta[0], alpha[1] / beta[1] };
+            System.Array.Sort(ratios);
+            Assert.Equal(System.Math.Sqrt(3 - System.Math.Sqrt(5)), ratios[0], 12);
+            Assert.Equal(System.Math.Sqrt(3 + System.Math.Sqrt(5)), ratios[1], 12);
+        }
+
+        [Fact]
+        public void HermitianIndefiniteBlockedFactorizationSolves()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // Order 70 is above the block size, so panels (ZLAHEF) are factored before the last
+            // unblocked step. A(i,j) = i/(1+|i-j|) above the diagonal (its conjugate below),
+            // +-(i+1) on it; b = A times ones, so the solve gives ones.
+            const int n = 70;
+            foreach (var triangle in new[] { MatrixTriangle.Upper, MatrixTriangle.Lower })
+            {
+                var a = new Array2D<C>(n, n);
+                var b = new Array2D<C>(n, 1);
+                for (int i = 0; i < n; i++)
+                    for (int j = 0; j < n; j++)
+                    {
+                        C value = i == j ? new C(i % 2 == 0 ? i + 1 : -(i + 1)) : I * (i < j ? 1.0 : -1.0) / (1 + System.Math.Abs(i - j));
+                        a[i, j] = value;
+                        b[i, 0] += value;
+                    }
+                var ipiv = new Array1D<int>(n);
+                BO<double>.O(triangle, n, a, ipiv, new Array1D<C>(n * 64), n * 64, out int info);
+                Assert.Equal(0, info);
+                BO<double>.Hetrs(triangle, n, 1, a, ipiv, b, out info);
+                for (int i = 0; i < n; i++)
+                {
+                    Assert.Equal(1.0, b[i, 0].Re, 10);
+                    Assert.Equal(0.0, b[i, 0].Im, 10);
+                }
+            }
+        }
     }
 }
