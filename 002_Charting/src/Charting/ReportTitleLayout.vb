@@ -1,6 +1,6 @@
 Namespace Charting
 
-Module ReportTitleLayout
+Partial Module ReportTitleLayout
 
 ''' <summary>
 ''' Fills title slots 3, 0 and 1. Only Title2 in slot 3 gets a caption; the other titles are

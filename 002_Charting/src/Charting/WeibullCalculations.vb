@@ -264,7 +264,7 @@ L5059:
 		Dim k As Integer
 		For k = 1 To pointCount
 			' Slices 0 and 2 of bounds are plotted; slice 1 is not read.
-			KMPlotHelpers.AddPoint(bounds(0, group, k), bounds(2, group, k), plotData)
+			KMPlotHelpers.AddDataPoint(bounds(0, group, k), bounds(2, group, k), plotData)
 		Next
 		ReDim Preserve plotData.XYData(plotData.NumDataPoints)
 	End Sub
