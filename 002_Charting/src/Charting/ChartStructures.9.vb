@@ -2,7 +2,7 @@ Namespace Charting
 Partial Module ChartStructures
 
 <Serializable()> _
-    Structure LabelSubstitutesType : Implements System.ICloneable
+    Partial Structure LabelSubstitutesType : Implements System.ICloneable
 
         Dim A As String
         Public B As String

@@ -231,7 +231,7 @@ Partial Friend NotInheritable Class FitReportWriter
 			temp = "(" & temp & ")*(" & S & ")"
 		End If
 		d.Mdl = "(" & temp & ")"
-		FormatHelpers.ULRD(d.Mdl, "")
+		FormatHelpers.INSERTMULT(d.Mdl, "")
 		temp = ""
 	End Sub
 	
