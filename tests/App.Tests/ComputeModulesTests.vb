@@ -20,4 +20,51 @@ Public Class ComputeModulesTests
         Assert.Equal(1.0, vr.Groups(1).wPP.Shape.Value, 6)
         Assert.Equal(1.482602, vr.Groups(1).wPP.Scale.Value, 5)
     End Sub
+    <Fact>
+    Public Sub RegressionOnDataWindowRowsAndAPredictedRow()
+        ' x = 1, 2, 3 with y = 2, 4, 7, and x = 4 with no y (only predicted): Sxx = 2, Sxy = 5,
+        ' slope 2.5, intercept 13/3 - 2.5 * 2 = -2/3, Syy = 38/3; the fourth row is predicted at -2/3 + 10.
+        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
+        Dim xs() As Double = {1, 2, 3, 4}
+        Dim ys() As Object = {2.0, 4.0, 7.0, ""}
+        For r As Integer = 1 To 4
+            ExportHelpers.SetCellValueSafe(sheet, r, 50, xs(r - 1))
+            ExportHelpers.SetCellValueSafe(sheet, r, 51, ys(r - 1))
+        Next
+        Dim mr As New Network.MRType
+        ReDim mr.Mdl.Vars(2)
+        For v As Integer = 1 To 2
+            mr.Mdl.Vars(v).Var.VarNo = 49 + v
+            mr.Mdl.Vars(v).Var.InternalType = BRAVATRO.Enums._InternalType.Numeric
+        Next
+        mr.YPos = 2
+        mr.Mdl.NumXs = 2 : mr.Mdl.Intercept = 1
+        ReDim mr.Mdl.df(2)
+        mr.Mdl.df(2).NumVars = 1 : mr.Mdl.df(2).VarId = New Integer() {0, 1}
+        Try
+            RegressionEngine.InitializeDesign(mr, Nothing)
+            ObservationLoader.PrepareRows(mr, Nothing)
+            ObservationLoader.ValidateData(mr, Nothing)
+            ObservationLoader.ReexpressData(mr, Nothing)
+            ReDim mr.Rob.Beta(0, mr.NX) : ReDim mr.Rob.LastBeta(mr.NX) : ReDim mr.Rob.MaxChange(0)
+            RegressionEngine.FitRobustWeighted(mr, Nothing)
+        Finally
+            For r As Integer = 1 To 4
+                ExportHelpers.SetCellValueSafe(sheet, r, 50, "")
+                ExportHelpers.SetCellValueSafe(sheet, r, 51, "")
+            Next
+        End Try
+        Assert.Equal(0, mr.ErrorSpec)
+        Assert.Equal(3, mr.NumRows.Used)
+        Assert.Equal(38.0 / 3.0, mr.SST, 9)
+        Assert.Equal(4, mr.A.RowNY(1))
+        Assert.Equal(2.5, mr.Mat.Beta(1), 9)
+        Assert.Equal(-2.0 / 3.0, mr.Mat.Beta(0), 9)
+        Dim obs As StatisticalRecords.MLObsType
+        ExportHelpers.SetCellValueSafe(sheet, 4, 50, 4.0)
+        ObservationLoader.LoadObservation(4, mr, obs)
+        ExportHelpers.SetCellValueSafe(sheet, 4, 50, "")
+        ObservationLoader.PredictObservation(4, mr, obs)
+        Assert.Equal(-2.0 / 3.0 + 10, mr.Row.Yhat, 9)
+    End Sub
 End Class

@@ -1,6 +1,5 @@
 Namespace Charting
-' The Durbin-Watson design of a fitted regression: waits for the regression engine's
-' ObservationLoader (the observation rows), which no file holds yet.
+' The Durbin-Watson design of a fitted regression, from its observation rows (ObservationLoader).
 Partial Module MatrixSolver
   Public Sub BuildDesignMatrix(ByRef useLag As Integer, ByRef results As Network.MRType)
     Dim term As Integer
