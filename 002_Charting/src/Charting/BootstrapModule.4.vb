@@ -8,17 +8,17 @@ Partial Module BootstrapModule
         ' ====================================================================================
         ' Change things for all plots
         ' ====================================================================================
-        SetObject(3, Style.Axis)
+        ChartHelpers.InitializeAxes(3, Style.Axis)
         ' Index 0 of each grid line array is set up further down as vertical and dark red, and
         ' index 1 as horizontal and dark blue. ReDim to 1 gives exactly those two slots.
         ReDim Style.GridLine1(1)
         ReDim Style.GridLine2(1)
-        Style.Legend.Init()
+        Style.Legend.Initialize()
         Style.Labs.Init()
-        Style.PlotData.Init()
+        Style.PlotData.Initialize()
         '
         ReDim Style.DataBar(3) : ReDim Style.DataLine(3) : ReDim Style.DataTick(3)
-        Style.Meta.Init()
+        Style.Meta.Initialize()
         '
         Style.NoIntercept = 0
         'Set up the Example
@@ -84,13 +84,13 @@ Partial Module BootstrapModule
         '
         '   Symbols -> Regular Symbols
         '
-        Style.Symbols.Init(1, Enums._ObjectNumType.Group, PLSO, 0, _
+        Style.Symbols.Initialize(1, Enums._ObjectNumType.Group, PLSO, 0, _
                   System.Drawing.Color.White, 100.0#, 1, 140, 80)
 
         '
         '   Symbols -> Extra Symbols
         '
-        Style.ExtraSymbols.Init(1, Enums._ObjectNumType.One, PLSO, 1, _
+        Style.ExtraSymbols.Initialize(1, Enums._ObjectNumType.One, PLSO, 1, _
                    System.Drawing.Color.Red, 100.0#, 1, 140, 80)
 
         ' Every GroupOrder and GLab array below is sized from this value, so it must be set before
@@ -401,25 +401,25 @@ Partial Module BootstrapModule
             Case Else
                 Style.CLIndFill.Active = Enums._YesNo.Yes
         End Select
-        Style.CLIndFill.Init(Enums._ObjectNumType.Group, Enums._ObjectFormatSource.Group, System.Drawing.Color.Yellow, 80)
+        Style.CLIndFill.Initialize(Enums._ObjectNumType.Group, Enums._ObjectFormatSource.Group, System.Drawing.Color.Yellow, 80)
         Style.CLMeanFill.Active = Enums._YesNo.No
-        Style.CLMeanFill.Init(Enums._ObjectNumType.Group, Enums._ObjectFormatSource.Group, System.Drawing.Color.Yellow, 80)
+        Style.CLMeanFill.Initialize(Enums._ObjectNumType.Group, Enums._ObjectFormatSource.Group, System.Drawing.Color.Yellow, 80)
         Style.ConBandFill.Active = Enums._YesNo.No
-        Style.ConBandFill.Init(Enums._ObjectNumType.Group, Enums._ObjectFormatSource.Group, System.Drawing.Color.Yellow, 80)
+        Style.ConBandFill.Initialize(Enums._ObjectNumType.Group, Enums._ObjectFormatSource.Group, System.Drawing.Color.Yellow, 80)
         Style.ProbEllipseFill.Active = Enums._YesNo.No
-        Style.ProbEllipseFill.Init(Enums._ObjectNumType.Group, Enums._ObjectFormatSource.Group, System.Drawing.Color.Yellow, 80)
+        Style.ProbEllipseFill.Initialize(Enums._ObjectNumType.Group, Enums._ObjectFormatSource.Group, System.Drawing.Color.Yellow, 80)
         Style.RegFill.Active = Enums._YesNo.No
-        Style.RegFill.Init(Enums._ObjectNumType.Group, Enums._ObjectFormatSource.Group, System.Drawing.Color.Yellow, 80)
+        Style.RegFill.Initialize(Enums._ObjectNumType.Group, Enums._ObjectFormatSource.Group, System.Drawing.Color.Yellow, 80)
         Style.PolyFill.Active = Enums._YesNo.No
-        Style.PolyFill.Init(Enums._ObjectNumType.Group, Enums._ObjectFormatSource.Group, System.Drawing.Color.Yellow, 80)
+        Style.PolyFill.Initialize(Enums._ObjectNumType.Group, Enums._ObjectFormatSource.Group, System.Drawing.Color.Yellow, 80)
         Style.LoessFill.Active = Enums._YesNo.No
-        Style.LoessFill.Init(Enums._ObjectNumType.Group, Enums._ObjectFormatSource.Group, System.Drawing.Color.Yellow, 80)
+        Style.LoessFill.Initialize(Enums._ObjectNumType.Group, Enums._ObjectFormatSource.Group, System.Drawing.Color.Yellow, 80)
         Style.SplineFill.Active = Enums._YesNo.No
-        Style.SplineFill.Init(Enums._ObjectNumType.Group, Enums._ObjectFormatSource.Group, System.Drawing.Color.Yellow, 80)
+        Style.SplineFill.Initialize(Enums._ObjectNumType.Group, Enums._ObjectFormatSource.Group, System.Drawing.Color.Yellow, 80)
         Style.MedSmoothFill.Active = Enums._YesNo.No
-        Style.MedSmoothFill.Init(Enums._ObjectNumType.Group, Enums._ObjectFormatSource.Group, System.Drawing.Color.Yellow, 80)
+        Style.MedSmoothFill.Initialize(Enums._ObjectNumType.Group, Enums._ObjectFormatSource.Group, System.Drawing.Color.Yellow, 80)
         Style.ConnFill.Active = Enums._YesNo.No
-        Style.ConnFill.Init(Enums._ObjectNumType.Group, Enums._ObjectFormatSource.Group, System.Drawing.Color.Yellow, 80)
+        Style.ConnFill.Initialize(Enums._ObjectNumType.Group, Enums._ObjectFormatSource.Group, System.Drawing.Color.Yellow, 80)
 
         '
         Style.Loess.Active = 0
@@ -562,7 +562,7 @@ Partial Module BootstrapModule
 
             Style.Axis(0).Ref.Label.setText(1, "")
             Style.Axis(0).Ref.Label.ResetLayout(4)
-            Style.Axis(0).Ref.Format.Init(0)
+            Style.Axis(0).Ref.Format.ResetDefaults(0)
             Style.Axis(0).Ref.Characters = 8
             Style.Axis(0).Ref.NumRefs = 0
             ' With NumRefs at 0 the arrays still get one slot at index 0, which is then cleared,
@@ -600,7 +600,7 @@ Partial Module BootstrapModule
             Style.Axis(3).Ref.MinRefPtStr = ""
             Style.Axis(3).Ref.Label.setText(1, "")
             Style.Axis(3).Ref.Label.ResetLayout(12)
-            Style.Axis(3).Ref.Format.Init(0)
+            Style.Axis(3).Ref.Format.ResetDefaults(0)
             Style.Axis(3).Ref.Characters = 8
             Style.Axis(3).Ref.NumRefs = 0
             ReDim Style.Axis(3).Ref.RefValue(Style.Axis(3).Ref.NumRefs)
@@ -647,16 +647,16 @@ Partial Module BootstrapModule
         '
         ' DATA BORDERS
         '
-        Call Style.BorderBoxHort.Init(1)
-        Call Style.BorderBoxVert.Init(0)
+        Call Style.BorderBoxHort.ApplyDefaults(1)
+        Call Style.BorderBoxVert.ApplyDefaults(0)
 
-        Call Style.BorderDotHort.Init(1)
-        Call Style.BorderDotVert.Init(0)
-        Call Style.BorderDTraceHort.Init(1)
-        Call Style.BorderDTraceVert.Init(0)
+        Call Style.BorderDotHort.SetDefaults(1)
+        Call Style.BorderDotVert.SetDefaults(0)
+        Call Style.BorderDTraceHort.SetDefaults(1)
+        Call Style.BorderDTraceVert.SetDefaults(0)
 
-        Call Style.BorderHistoHort.Init(1)
-        Call Style.BorderHistoVert.Init(0)
+        Call Style.BorderHistoHort.SetDefaults(1)
+        Call Style.BorderHistoVert.SetDefaults(0)
 
         ' Both border orders start as the identity 0–3, so the four border kinds draw in their
         ' index order until the user reorders them.
