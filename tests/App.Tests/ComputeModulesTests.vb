@@ -67,4 +67,22 @@ Public Class ComputeModulesTests
         ObservationLoader.PredictObservation(4, mr, obs)
         Assert.Equal(-2.0 / 3.0 + 10, mr.Row.Yhat, 9)
     End Sub
+    <Fact>
+    Public Sub RandomizationTestOfASlopeCountsOnlyLargerSlopes()
+        ' Two points, x = 0, 1 and y = 0, 1: each shuffle of y gives slope +1 or -1. Against an
+        ' observed slope of 1 no shuffle is strictly larger, so 10 runs give 1/10; against 0.5
+        ' every shuffle is, giving 10/10. Either way whatever the random order.
+        Dim x() As Double = {0, 0, 1}
+        Dim y() As Double = {0, 0, 1}
+        Dim w() As Double = {0, 1, 1}
+        Dim lr As New DemingModel.LinRegType
+        lr.N = 2 : lr.NRandTest = 10
+        lr.Beta = New Double() {0, 1}
+        RandomizationTests.ComputeRegressionRandomizationTest(x, y, w, lr, Nothing)
+        Assert.Equal(0.1, lr.ProbRand, 12)
+        Assert.Equal(10.0, lr.ProbRandN)
+        lr.Beta(1) = 0.5
+        RandomizationTests.ComputeRegressionRandomizationTest(x, y, w, lr, Nothing)
+        Assert.Equal(1.0, lr.ProbRand, 12)
+    End Sub
 End Class
