@@ -4,7 +4,7 @@ Public Class ChartMetafileTests
     ' The chart defaults as the data window loads them. Its first start builds the lists and stores them, knowing
     ' "nothing stored" by hidden string 5584, which must be a number; without the table the loader stops there, so
     ' the lists are stored here as that start would (from the group colors the loader set) and read back by it.
-    Private Shared Sub LoadChartDefaults()
+    Friend Shared Sub LoadChartDefaults()
         Try
             Tolerances.LoadChartDefaults()
         Catch ex As InvalidCastException

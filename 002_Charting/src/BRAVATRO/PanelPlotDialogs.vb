@@ -35,6 +35,8 @@ Public Class HistogramFrm
     Inherits ChartFormatDialog
     Friend Frm As ChartStructures.ScatterPlotInType
     Friend HistInitType As Integer
+    ''' <summary>Set when the dialog draws the edits into the working plot itself; the caller then keeps its own settings text.</summary>
+    Friend UpdateWorkingPlot As Boolean
 End Class
 
 ''' <summary>The dialog of a regression plot (procedure 58).</summary>

@@ -4,7 +4,7 @@ Namespace Charting
 Partial Module BootstrapModule
     Public Sub RenderScatterPlot(ByVal objectType As Integer, _
                                  ByVal plotArray() As ChartStructures.PlotArrayType, _
-                                 ByVal plot As ChartStructures.ScatterPlotType, _
+                                 ByRef plot As ChartStructures.ScatterPlotType, _
                                  ByRef gr As System.Drawing.Graphics, _
                                  ByRef worker As System.ComponentModel.BackgroundWorker)
 

@@ -11,7 +11,7 @@ Partial Module ChartHelpers
     ''' at least N + 1 elements. The run stops early, leaving a partly drawn canvas, when
     ''' cancellation is pending at one of its checks.
     ''' </summary>
-    Public Sub DrawPlot(ByVal plotType As Integer, ByVal points() As PlotArrayType, ByVal plot As ScatterPlotType, ByRef canvas As System.Drawing.Graphics, ByRef worker As BackgroundWorker)
+    Public Sub DrawPlot(ByVal plotType As Integer, ByVal points() As PlotArrayType, ByRef plot As ScatterPlotType, ByRef canvas As System.Drawing.Graphics, ByRef worker As BackgroundWorker)
 
         '****************************************************************************************
         'program   : DrawPlot

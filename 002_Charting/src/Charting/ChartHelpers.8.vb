@@ -405,7 +405,7 @@ Partial Friend Module ChartHelpers
         End Try
     End Sub
 
-    Public Sub DrawExtraSymbols(ByVal Plot As ChartStructures.ScatterPlotType, ByRef g2 As System.Drawing.Graphics)
+    Public Sub DrawExtraSymbols(ByRef Plot As ChartStructures.ScatterPlotType, ByRef g2 As System.Drawing.Graphics)
 
         Dim Value, x, y As Double
         Dim j As Integer

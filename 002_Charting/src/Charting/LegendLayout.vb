@@ -70,7 +70,7 @@ Partial Module LegendLayout
   End Sub
 
 
-  Public Sub DrawScatterLegend(ByVal ScatterPlot As ScatterPlotType, ByRef gr As Graphics)
+  Public Sub DrawScatterLegend(ByRef ScatterPlot As ScatterPlotType, ByRef gr As Graphics)
     ' The same horizontal offset is used in all five legend routines and is passed to both layout
     ' and entry drawing. Changing it in only one place would misalign the entries with their
     ' sections.
@@ -104,7 +104,7 @@ Partial Module LegendLayout
   ''' Same steps as DrawScatterLegend, except the entries are drawn by RenderLegendEntries instead
   ''' of DrawScatterLegendEntries.
   ''' </summary>
-  Public Sub DrawScatterLegendCompact(ByVal ScatterPlot As ScatterPlotType, ByRef gr As Graphics)
+  Public Sub DrawScatterLegendCompact(ByRef ScatterPlot As ScatterPlotType, ByRef gr As Graphics)
     Const XOrigin As Integer = 3
     Dim LegendLeft As Integer = ScatterPlot.Legend.Left
     Dim LegendBot As Integer

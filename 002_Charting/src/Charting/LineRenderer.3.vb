@@ -302,7 +302,7 @@ Partial Module LineRenderer
     ''' Draws the main fitted line of a scatter plot, cut to the x (Axis 2) and y (Axis 0) ranges,
     ''' then converted to pixels.
     ''' </summary>
-    Friend Sub DrawScatterRegressionLine(ByVal lineKind As Integer, ByVal seriesIndex As Integer, ByVal regression As ChartStructures.RegressionData, ByVal plot As ChartStructures.ScatterPlotType, ByRef canvas As System.Drawing.Graphics)
+    Friend Sub DrawScatterRegressionLine(ByVal lineKind As Integer, ByVal seriesIndex As Integer, ByVal regression As ChartStructures.RegressionData, ByRef plot As ChartStructures.ScatterPlotType, ByRef canvas As System.Drawing.Graphics)
         Dim x1 As Integer, x2 As Integer
         Dim startX As Double, endX As Double
         Dim xMin As Double = plot.Axis(2).Ref.Minimum, xMax As Double = plot.Axis(2).Ref.Maximum, y1 As Integer, y2 As Integer, startY As Double, endY As Double
@@ -370,7 +370,7 @@ Partial Module LineRenderer
     ''' Like DrawScatterRegressionLine, but lineKind also picks which fitted coefficients are drawn,
     ''' so each regression method gets its own line and style.
     ''' </summary>
-    Friend Sub DrawRegressionLines(ByVal lineKind As Integer, ByVal seriesIndex As Integer, ByVal regression As ChartStructures.RegressionData, ByVal plot As ChartStructures.ScatterPlotType, ByRef canvas As System.Drawing.Graphics)
+    Friend Sub DrawRegressionLines(ByVal lineKind As Integer, ByVal seriesIndex As Integer, ByVal regression As ChartStructures.RegressionData, ByRef plot As ChartStructures.ScatterPlotType, ByRef canvas As System.Drawing.Graphics)
         ' A fit needs at least two points, so an empty or single-point regression draws nothing.
         If regression.Count <= 1 Then Exit Sub
         Dim intercept As Double, slope As Double

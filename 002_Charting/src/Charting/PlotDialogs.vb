@@ -33,19 +33,19 @@ Module PlotDialogs
             ' The editor opens only when interactive editing is asked for and not in batch mode;
             ' the histogram is drawn either way.
             If ((SPL.EditInteractive <> 0) And ReportSettings.BatchMode = False) Then
-                AppContext.ChartFormFactory.HistogramForm().InitState = 1
+                AppContext.ChartFormFactory.HistogramForm().HistInitType = 1
                 Dim f As BRAVATRO.HistogramFrm = AppContext.ChartFormFactory.HistogramForm()
                 ' The form gets copies, so edits in the dialog never change SPL or XYData drawn
                 ' below.
-                f.PlotIn.SPL = CType(SPL.Clone(), ChartStructures.SpInParmsType)
-                f.PlotIn.SPL.GraphicsInitType = 2
-                f.PlotIn.InString = InString
-                f.PlotIn.XYData = CType(XYData.Clone(), ChartStructures.PlotArrayType())
+                f.Frm.SPL = CType(SPL.Clone(), ChartStructures.SpInParmsType)
+                f.Frm.SPL.GraphicsInitType = 2
+                f.Frm.InString = InString
+                f.Frm.XYData = CType(XYData.Clone(), ChartStructures.PlotArrayType())
                 Dim result As System.Windows.Forms.DialogResult = AppContext.ChartFormFactory.HistogramForm().ShowDialog()
                 ' The edited settings string is copied back only when the form does not update the
                 ' working plot.
                 If Not AppContext.ChartFormFactory.HistogramForm().UpdateWorkingPlot Then
-                    InString = f.PlotIn.InString
+                    InString = f.Frm.InString
                 End If
                 AppContext.ChartFormFactory.HistogramForm().Dispose()
             End If
@@ -118,7 +118,7 @@ Module PlotDialogs
         Next
         AppHelpers.Tick()
 
-        ProbPlotConverter.ExchangeParameters(SPL, XYData, FileNameCount, MetafileName, hwn.Settings(0), hwn.ProbPlotSubType, e_rtb)
+        ProbPlotConverter.ExchangeParameters(SPL, XYData, FileNameCount, MetafileName, hwn.Settings(0), hwn.ItemIndex, e_rtb)
 
     End Sub
 
@@ -273,7 +273,7 @@ Module PlotDialogs
         Dim jj As Integer
         Dim MaxX As Double
 
-        GPL(1).PD.DataLabelVar = 0
+        GPL(1).PlotData.DataLabelVar = 0
 
         Dim CTitle As String = ""
         Dim CSubTitle As String = ""
@@ -310,10 +310,10 @@ Module PlotDialogs
         GPL(1).Meta.ShowLegend = 1
         GPL(1).Meta.LegendLength = ClusterPL.Rightspace
 
-        If GPL(1).PD.NumGroups = 0 Then GPL(1).PD.NumGroups = 1
+        If GPL(1).PlotData.NumGroups = 0 Then GPL(1).PlotData.NumGroups = 1
 
-        ReDim SymArr(GPL(1).PD.NumGroups)
-        For grp = 1 To GPL(1).PD.NumGroups Step 1
+        ReDim SymArr(GPL(1).PlotData.NumGroups)
+        For grp = 1 To GPL(1).PlotData.NumGroups Step 1
             j1 = grp
 
             Do While j1 > 15
@@ -327,12 +327,12 @@ Module PlotDialogs
         Call ChartAxisHelpers.ComputeLegendWidth(GPL(1), SymArr)
 
         ' All plotted heights are at most 0, so a positive XMax is clamped to 0.
-        If GPL(1).PD.XMax > 0 Then
-            GPL(1).PD.XMax = 0
+        If GPL(1).PlotData.XMax > 0 Then
+            GPL(1).PlotData.XMax = 0
         End If
         ' One slot of margin is left on each side of the shown positions.
-        GPL(1).PD.YMin = sx
-        GPL(1).PD.YMax = ex
+        GPL(1).PlotData.YMin = sx
+        GPL(1).PlotData.YMax = ex
 
         AppHelpers.Tick()
 
@@ -343,8 +343,8 @@ Module PlotDialogs
         ChartAxisHelpers.DrawAxisLabels(MetaHandle, GPL(1))
         ChartAxisHelpers.DrawLegend(GPL(1), SymArr, ptfs)
         ' XMin must differ from XMax and YMin from YMax, or the factors are not finite.
-        GPL(1).Xfactor = (1 / (GPL(1).PD.XMax - GPL(1).PD.XMin)) * (GPL(1).Meta.AxisLoc(1) - GPL(1).Meta.AxisLoc(0))
-        GPL(1).Yfactor = (1 / (GPL(1).PD.YMax - GPL(1).PD.YMin)) * (GPL(1).Meta.AxisLoc(2) - GPL(1).Meta.AxisLoc(3))
+        GPL(1).Xfactor = (1 / (GPL(1).PlotData.XMax - GPL(1).PlotData.XMin)) * (GPL(1).Meta.AxisLoc(1) - GPL(1).Meta.AxisLoc(0))
+        GPL(1).Yfactor = (1 / (GPL(1).PlotData.YMax - GPL(1).PlotData.YMin)) * (GPL(1).Meta.AxisLoc(2) - GPL(1).Meta.AxisLoc(3))
         GPL(1).Labs.DataPoint.Font.Angle = 0
         GPL(1).Labs.DataPoint.Font.FontName = ReportSettings.PlotFontDefaults.FontName
         ChartAxisHelpers.GetFontColor(GPL(1).Labs.DataPoint.Font, FontColor)
@@ -352,7 +352,7 @@ Module PlotDialogs
         y1 = 0 - 1
         ReportSettings.PrintedRowCnt = 0
         ReDim LT(1)
-        Call AxisGeometry.InitLineTypes(GPL(1).ConnLine, LT, GPL(1).PD.NumGroups, GPL(1), SymArr)
+        Call AxisGeometry.InitLineTypes(GPL(1).ConnLine, LT, GPL(1).PlotData.NumGroups, GPL(1), SymArr)
         AppHelpers.Tick()
         ReportSettings.PrintedRowCnt = 0
         For k = 1 To ClusterPL.NumRows - 1
@@ -364,16 +364,16 @@ Module PlotDialogs
             If ff < ClusterPL.XStart Then Near = 1
             If dd > ClusterPL.XStop Then Near = 1
             If Near = 0 Then
-                Y0i = (XF * (dd - GPL(1).PD.YMin)) * GPL(1).Yfactor + GPL(1).Meta.AxisLoc(3)
-                Y1i = (XF * (ff - GPL(1).PD.YMin)) * GPL(1).Yfactor + GPL(1).Meta.AxisLoc(3)
+                Y0i = (XF * (dd - GPL(1).PlotData.YMin)) * GPL(1).Yfactor + GPL(1).Meta.AxisLoc(3)
+                Y1i = (XF * (ff - GPL(1).PlotData.YMin)) * GPL(1).Yfactor + GPL(1).Meta.AxisLoc(3)
                 ' The tree is drawn on its side: merge heights are negated so they grow leftward
                 ' from 0, and positions run along the vertical axis.
                 xv1 = -Data(k)
                 xi1 = -XI(k)
                 yv1 = -YI(k)
-                Pos = ((xv1 - GPL(1).PD.XMin) * GPL(1).Xfactor) + GPL(1).Meta.AxisLoc(0)
-                X0i = ((xi1 - GPL(1).PD.XMin) * GPL(1).Xfactor) + GPL(1).Meta.AxisLoc(0)
-                X1i = (yv1 - GPL(1).PD.XMin) * GPL(1).Xfactor + GPL(1).Meta.AxisLoc(0)
+                Pos = ((xv1 - GPL(1).PlotData.XMin) * GPL(1).Xfactor) + GPL(1).Meta.AxisLoc(0)
+                X0i = ((xi1 - GPL(1).PlotData.XMin) * GPL(1).Xfactor) + GPL(1).Meta.AxisLoc(0)
+                X1i = (yv1 - GPL(1).PlotData.XMin) * GPL(1).Xfactor + GPL(1).Meta.AxisLoc(0)
                 If (dd >= ClusterPL.XStart) Then
                     LT(1).X0 = X0i
                     LT(1).Y0 = Y0i
@@ -414,9 +414,9 @@ Module PlotDialogs
         ' the axis.
         X = (dd + ff) / 2
         If ((X >= ClusterPL.XStart) And (X <= ClusterPL.XStop)) Then
-            Y0i = (XF * (X - GPL(1).PD.YMin)) * GPL(1).Yfactor + GPL(1).Meta.AxisLoc(3)
+            Y0i = (XF * (X - GPL(1).PlotData.YMin)) * GPL(1).Yfactor + GPL(1).Meta.AxisLoc(3)
             X0i = GPL(1).Meta.AxisLoc(0)
-            Pos = ((-MaxX - GPL(1).PD.XMin) * GPL(1).Xfactor) + GPL(1).Meta.AxisLoc(0)
+            Pos = ((-MaxX - GPL(1).PlotData.XMin) * GPL(1).Xfactor) + GPL(1).Meta.AxisLoc(0)
 
             LT(1).X0 = Pos
             LT(1).Y0 = Y0i
@@ -431,11 +431,11 @@ Module PlotDialogs
             ' are indexed through them.
             FoundY = GroupName(InvGrpCnt(TmpData(k)))
 
-            Pos = (XF * (k + SubSetFactor - GPL(1).PD.YMin)) * GPL(1).Yfactor + GPL(1).Meta.AxisLoc(3)
+            Pos = (XF * (k + SubSetFactor - GPL(1).PlotData.YMin)) * GPL(1).Yfactor + GPL(1).Meta.AxisLoc(3)
             AxisRangeCalculator.DrawText(MetaHandle, FoundY, GPL(1).Meta.AxisLoc(1) + 100, Pos, GPL(1).Labs.DataPoint.Color, FontColor, 0, 0)
 
         Next
-        Pos = (XF * (ClusterPL.XStop + 1 + SubSetFactor - GPL(1).PD.YMin)) * GPL(1).Yfactor + GPL(1).Meta.AxisLoc(3)
+        Pos = (XF * (ClusterPL.XStop + 1 + SubSetFactor - GPL(1).PlotData.YMin)) * GPL(1).Yfactor + GPL(1).Meta.AxisLoc(3)
         AxisRangeCalculator.DrawText(MetaHandle, ClusterPL.LabelName, GPL(1).Meta.AxisLoc(1) + 100, Pos, GPL(1).Labs.DataPoint.Color, FontColor, 0, 0)
 
 
