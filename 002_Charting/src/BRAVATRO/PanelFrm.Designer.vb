@@ -6710,6 +6710,8 @@ Partial Public NotInheritable Class PanelFrm
         Me.SplitContainer1.Size = New System.Drawing.Size(346, 780)
         Me.SplitContainer1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.SplitContainer1.Orientation = System.Windows.Forms.Orientation.Horizontal
+        ' The fields pane (Panel1) takes most of the height; the grid and the run buttons are below.
+        Me.SplitContainer1.SplitterDistance = 560
         Me.SplitContainer1.Name = "SplitContainer1"
         Me.SplitContainer1.TabIndex = 0
         '
