@@ -52,7 +52,9 @@ Partial Public NotInheritable Class PanelFrm
 
         Me.ResumeLayout()
         IsDirtyFlag = True
-        ' Procedures 201, 202 and 203 also load their cell values, after layout has resumed.
+        ' Procedures 201, 202 and 203 also load their cell values, after layout has resumed (this
+        ' program's own, Mode 0; AppLayout's pages of those numbers are other procedures).
+        If ReportSettings.Mode <> 0 Then Exit Sub
         Select Case ProcIdNum
             Case 201, 202, 203
                 LoadCellValues()

@@ -104,7 +104,9 @@ Partial Public NotInheritable Class PanelFrm
         End If
 
         ' This refresh runs on every validation, including calls that the pending flag skipped
-        ' above.
+        ' above. The procedures below are this program's own (Mode 0): a panel whose records come
+        ' from the caller (AppLayout's, whose procedure numbers overlap these) runs none of them.
+        If ReportSettings.Mode <> 0 Then Exit Sub
         Select Case ProcIdNum
             Case Is = 332, 335, 336, 337, 338
                 RefreshResults()
@@ -201,6 +203,7 @@ Partial Public NotInheritable Class PanelFrm
             ButtonFactory.SetTextBoxValue(Textbox1(TextBoxId), TextBoxId, Records, ProcIdNum, False, "")
         End If
 
+        If ReportSettings.Mode <> 0 Then Exit Sub
         Select Case ProcIdNum
             Case Is = 201, 202, 203
                 Select Case TextBoxId
@@ -280,6 +283,7 @@ Partial Public NotInheritable Class PanelFrm
             End If
 
 
+            If ReportSettings.Mode <> 0 Then Exit Sub
             Select Case ProcIdNum
                 Case Is = 157, 158, 159, 373
                     Select Case TextBoxId
