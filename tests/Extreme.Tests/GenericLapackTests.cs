@@ -251,5 +251,139 @@ namespace Extreme.Tests
             Assert.Equal(0.0, ratio.Re, 10);
             Assert.Equal(System.Math.Sin(60 * System.Math.PI / 31) / System.Math.Sin(30 * System.Math.PI / 31), ratio.Im, 10);
         }
+
+        [Fact]
+        public void BidiagonalSingularValuesByDivideAndConquer()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // The upper bidiagonal matrix of order 30 with ones on both diagonals has the singular
+            // values 2 cos(k pi / 61), k = 1..30. Blocks of at most 6 rows are solved by QR
+            // iteration and merged by the secular equation.
+            const int n = 30;
+            var d = new Array1D<double>(n);
+            var e = new Array1D<double>(n);
+            for (int i = 0; i < n; i++) { d[i] = 1; e[i] = 1; }
+            // u and vt start as the identity (as the bidiagonal SVD driver sets them).
+            var u = new Array2D<double>(n, n);
+            var vt = new Array2D<double>(n, n);
+            for (int i = 0; i < n; i++) u[i, i] = vt[i, i] = 1;
+            BO<double>.V(n, 0, d, e, u, vt, 6, new Array1D<int>(8 * n), new Array1D<double>(3 * n * n + 2 * n), out int info);
+            Assert.Equal(0, info);
+            var s = (double[])d.Values.Clone();
+            System.Array.Sort(s);
+            for (int k = 1; k <= n; k++)
+                Assert.Equal(2 * System.Math.Cos(k * System.Math.PI / 61), s[n - k], 12);
+            // B v1 = s1 u1 for the first pair of vectors.
+            int top = System.Array.IndexOf(d.Values, s[n - 1]);
+            for (int i = 0; i < n; i++)
+            {
+                double bv = vt[top, i] + (i < n - 1 ? vt[top, i + 1] : 0);
+                Assert.Equal(s[n - 1] * u[i, top], bv, 10);
+            }
+        }
+
+        [Fact]
+        public void ComplexSchurFormByMultishiftQR()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // The Hessenberg matrix tridiag(i, 2, -i) of order 100 is Hermitian with the
+            // eigenvalues 2 + 2 cos(k pi / 101). Order 100 is above the crossover 75, so the
+            // multishift QR with aggressive early deflation runs.
+            const int n = 100;
+            var h = new Array2D<C>(n, n);
+            for (int i = 0; i < n; i++)
+            {
+                h[i, i] = 2;
+                if (i > 0) { h[i, i - 1] = I; h[i - 1, i] = -I; }
+            }
+            var w = new Array1D<C>(n);
+            var z = new Array2D<C>(n, n);
+            BO<double>.Z('S', 'I', n, 1, n, h, w, z, new Array1D<C>(10 * n), 10 * n, out int info);
+            Assert.Equal(0, info);
+            var re = new double[n];
+            for (int i = 0; i < n; i++)
+            {
+                Assert.Equal(0.0, w[i].Im, 10);
+                re[i] = w[i].Re;
+            }
+            System.Array.Sort(re);
+            for (int k = 1; k <= n; k++)
+                Assert.Equal(2 + 2 * System.Math.Cos((n + 1 - k) * System.Math.PI / (n + 1)), re[k - 1], 10);
+        }
+
+        [Fact]
+        public void DoubleComplexMultishiftQREigenvalues()
+        {
+            // The same Hermitian tridiag(i, 2, -i) of order 100 through the double complex
+            // multishift QR (ZLAQR0 on DoubleComplex): eigenvalues 2 + 2 cos(k pi / 101).
+            const int n = 100;
+            var h = new Array2D<DoubleComplex>(n, n);
+            for (int i = 0; i < n; i++)
+            {
+                h[i, i] = 2;
+                if (i > 0) { h[i, i - 1] = new DoubleComplex(0, 1); h[i - 1, i] = new DoubleComplex(0, -1); }
+            }
+            var w = new Array1D<DoubleComplex>(n);
+            RQ.O(false, false, n, 1, n, h, w, 1, n, new Array2D<DoubleComplex>(1, 1), new Array1D<DoubleComplex>(10 * n), 10 * n, out int info);
+            Assert.Equal(0, info);
+            var re = new double[n];
+            for (int i = 0; i < n; i++) re[i] = w[i].Re;
+            System.Array.Sort(re);
+            for (int k = 1; k <= n; k++)
+                Assert.Equal(2 + 2 * System.Math.Cos((n + 1 - k) * System.Math.PI / (n + 1)), re[k - 1], 10);
+        }
+
+        [Fact]
+        public void ComplexGeneralizedSingularValuesAreTheSingularValues()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // A = [1 i; 0 2] (by columns), B = I: the pairs alpha/beta are the singular values of
+            // A B^-1 = A. A^H A = [1 i; -i 5] has the eigenvalues 3 +- sqrt(5).
+            var a = new Array2D<C>(new C[] { 1, 0, I, 2 }, 0, 2);
+            var b = new Array2D<C>(new C[] { 1, 0, 0, 1 }, 0, 2);
+            var alpha = new Array1D<double>(2);
+            var beta = new Array1D<double>(2);
+            var none = new Array2D<C>(1, 1);
+            BO<double>.O('N', 'N', 'N', 2, 2, 2, out int k, out int l, a, b, alpha, beta, none, none, none,
+                new Array1D<C>(10), new Array1D<double>(4), new Array1D<int>(2), out int info);
+            Assert.Equal(0, info);
+            Assert.Equal(0, k);
+            Assert.Equal(2, l);
+            var ratios = new[] { alpha[0] / beta[0], alpha[1] / beta[1] };
+            System.Array.Sort(ratios);
+            Assert.Equal(System.Math.Sqrt(3 - System.Math.Sqrt(5)), ratios[0], 12);
+            Assert.Equal(System.Math.Sqrt(3 + System.Math.Sqrt(5)), ratios[1], 12);
+        }
+
+        [Fact]
+        public void HermitianIndefiniteBlockedFactorizationSolves()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            // Order 70 is above the block size, so panels (ZLAHEF) are factored before the last
+            // unblocked step. A(i,j) = i/(1+|i-j|) above the diagonal (its conjugate below),
+            // +-(i+1) on it; b = A times ones, so the solve gives ones.
+            const int n = 70;
+            foreach (var triangle in new[] { MatrixTriangle.Upper, MatrixTriangle.Lower })
+            {
+                var a = new Array2D<C>(n, n);
+                var b = new Array2D<C>(n, 1);
+                for (int i = 0; i < n; i++)
+                    for (int j = 0; j < n; j++)
+                    {
+                        C value = i == j ? new C(i % 2 == 0 ? i + 1 : -(i + 1)) : I * (i < j ? 1.0 : -1.0) / (1 + System.Math.Abs(i - j));
+                        a[i, j] = value;
+                        b[i, 0] += value;
+                    }
+                var ipiv = new Array1D<int>(n);
+                BO<double>.O(triangle, n, a, ipiv, new Array1D<C>(n * 64), n * 64, out int info);
+                Assert.Equal(0, info);
+                BO<double>.Hetrs(triangle, n, 1, a, ipiv, b, out info);
+                for (int i = 0; i < n; i++)
+                {
+                    Assert.Equal(1.0, b[i, 0].Re, 10);
+                    Assert.Equal(0.0, b[i, 0].Im, 10);
+                }
+            }
+        }
     }
 }
