@@ -230,7 +230,7 @@ namespace Extreme
             {
                 // Each nonzero row of b is mapped to its permuted position, and that position also
                 // becomes part of the nonzero pattern.
-                indices[i] = RowPermutation.Inverse(rhsMem.Indexes[rhsStart + i]);
+                indices[i] = RowPermutation[rhsMem.Indexes[rhsStart + i]];
                 solution[indices[i]] = data[rhsStart + i];
             }
 

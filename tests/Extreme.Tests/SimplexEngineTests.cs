@@ -51,6 +51,24 @@ namespace Extreme.Tests
         }
 
         [Fact]
+        public void SparseBasisSolveMapsEachRowToItsPivotPosition()
+        {
+            // B = [[0 0 2] [3 0 0] [0 4 0]] pivots its rows in a cycle; B x = (2, 3, 4) gives
+            // x = (1, 1, 1) in any column order. The simplex basis solves sparse columns this way.
+            var matrix = Matrix.CreateSparse(3, 3);
+            matrix.BeginFill();
+            matrix.SetValueAtFilling(3, 1, 0);
+            matrix.SetValueAtFilling(4, 2, 1);
+            matrix.SetValueAtFilling(2, 0, 2);
+            var lu = (SparseSingularLUDecomposition)matrix.GetLUDecomposition(false);
+            lu.Decompose(1.0);
+            var b = Vector.CreateSparse(3, new[] { 0, 1, 2 }, new[] { 2.0, 3.0, 4.0 });
+            var x = new double[3];
+            lu.SolveSparse((QO<double>)b, x, new int[3]);
+            Assert.Equal(new[] { 1.0, 1.0, 1.0 }, x);
+        }
+
+        [Fact]
         public void ActiveSetTakesTheRowThatBlocksTheStep()
         {
             // x, y >= 0 and x + y <= 2 (constraint 2). At (0, 0) a gradient (1, -2) presses x
