@@ -239,7 +239,7 @@ namespace Extreme {
             // Apply the reverse row permutation
             var E2 = V2 as SparseVector;
             if (!object.ReferenceEquals(E2, null)) {
-                Permutation P = basisMatrixLU.RowPermutation;
+                Permutation P = basisMatrixLU.RowPermutation.GetInverse();
                 var tmp = E2.SetToZero();
                 for (int i = 0; i < x.Length; i++) {
                     double p = x[i];
@@ -250,6 +250,8 @@ namespace Extreme {
                     if (Math.Abs(p) > 1e-14)
                         E2.AppendEntry(p, P[i]);
                 }
+                // The permutation scatters the entries out of index order.
+                E2.Sort();
             }
             else
                 v.Permute(basisMatrixLU.RowPermutation, true);
