@@ -483,7 +483,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)m * n * (kl + ku)))
 				nativeOperations.BandLUDecompose(m, n, kl, ku, ab, ipiv, out info);
 			else
-				BO<T>.Z(m, n, kl, ku, ab, ipiv, out info);
+				BO<T>.Gbtrf(m, n, kl, ku, ab, ipiv, out info);
 		}
 
 		public override void BandLUSolve(TransposeOperation trans, int n, int kl, int ku, int nrhs, Array2D<T> ab, Array1D<int> ipiv, Array2D<T> b, out int info)
