@@ -3,6 +3,7 @@ using Extreme.Mathematics;
 using Extreme.Mathematics.Generic;
 using Extreme.Mathematics.Generic.LinearAlgebra.Implementation;
 using Extreme.Mathematics.LinearAlgebra.Complex;
+using System;
 using Xunit;
 using C = Extreme.Mathematics.Complex<double>;
 
@@ -384,6 +385,84 @@ namespace Extreme.Tests
                     Assert.Equal(0.0, b[i, 0].Im, 10);
                 }
             }
+        }
+
+        [Fact]
+        public void GenericProviderSolvesByLU()
+        {
+            // The generic managed provider registers GenericLapack<T> for the decompositions.
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            var ops = CoreImplementations<double>.Decompositions;
+            Assert.IsType<GenericLapack<double>>(ops);
+            // A = [2 1 1; 4 3 3; 8 7 9] (by columns), b = [4 10 24]: x = [1 1 1].
+            var a = new Array2D<double>(new double[] { 2, 4, 8, 1, 3, 7, 1, 3, 9 }, 0, 3);
+            var ipiv = new Array1D<int>(3);
+            ops.LUDecompose(3, 3, a, ipiv, out int info);
+            var b = new Array2D<double>(new double[] { 4, 10, 24 }, 0, 3);
+            ops.LUSolve(TransposeOperation.None, 3, 1, a, ipiv, b, out info);
+            Assert.Equal(0, info);
+            for (int i = 0; i < 3; i++)
+                Assert.Equal(1.0, b[i, 0], 12);
+        }
+
+        [Fact]
+        public void GenericProviderSingularValuesAndEigenvalues()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            var ops = new GenericLapack<double>();
+            // A = [3 0; 4 5]: A'A = [25 20; 20 25] has the eigenvalues 45 and 5.
+            var a = new Array2D<double>(new double[] { 3, 4, 0, 5 }, 0, 2);
+            var s = new Array1D<double>(2);
+            ops.SingularValueDecompose('A', 2, 2, a, s, new Array2D<double>(2, 2), new Array2D<double>(2, 2), out int info);
+            Assert.Equal(0, info);
+            Assert.Equal(System.Math.Sqrt(45), s[0], 12);
+            Assert.Equal(System.Math.Sqrt(5), s[1], 12);
+            // [0 1; -2 -3] has the eigenvalues -1 and -2.
+            var g = new Array2D<double>(new double[] { 0, -2, 1, -3 }, 0, 2);
+            var wr = new Array1D<double>(2);
+            var wi = new Array1D<double>(2);
+            ops.EigenvalueDecompose('N', 'N', 2, g, wr, wi, new Array2D<double>(1, 1), new Array2D<double>(1, 1), out info);
+            Assert.Equal(0, info);
+            var sorted = new[] { wr[0], wr[1] };
+            System.Array.Sort(sorted);
+            Assert.Equal(-2.0, sorted[0], 12);
+            Assert.Equal(-1.0, sorted[1], 12);
+            Assert.Equal(0.0, wi[0], 12);
+        }
+
+        [Fact]
+        public void GenericProviderComplexDecompositions()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            var ops = new GenericLapack<double>();
+            // H = [2 i; -i 2] is Hermitian with the eigenvalues 1 and 3, which are also its
+            // singular values.
+            Func<Array2D<C>> h = () => new Array2D<C>(new C[] { 2, -I, I, 2 }, 0, 2);
+            var w = new Array1D<double>(2);
+            ops.HermitianEigenvalueDecompose('V', MatrixTriangle.Lower, 2, h(), w, out int info);
+            Assert.Equal(0, info);
+            Assert.Equal(1.0, w[0], 12);
+            Assert.Equal(3.0, w[1], 12);
+            var wc = new Array1D<C>(2);
+            ops.EigenvalueDecompose('N', 'V', 2, h(), wc, new Array2D<C>(1, 1), new Array2D<C>(2, 2), out info);
+            Assert.Equal(0, info);
+            var re = new[] { wc[0].Re, wc[1].Re };
+            System.Array.Sort(re);
+            Assert.Equal(1.0, re[0], 12);
+            Assert.Equal(3.0, re[1], 12);
+            var s = new Array1D<double>(2);
+            ops.SingularValueDecompose('A', 2, 2, h(), s, new Array2D<C>(2, 2), new Array2D<C>(2, 2), out info);
+            Assert.Equal(0, info);
+            Assert.Equal(3.0, s[0], 12);
+            Assert.Equal(1.0, s[1], 12);
+            // The complex LU inverse: inv(H) = [2 -i; i 2] / 3.
+            var hh = h();
+            var ipiv = new Array1D<int>(2);
+            ops.LUDecompose(2, 2, hh, ipiv, out info);
+            ops.LUInvert(2, hh, ipiv, out info);
+            Assert.Equal(0, info);
+            Assert.Equal(2.0 / 3, hh[0, 0].Re, 12);
+            Assert.Equal(-1.0 / 3, hh[0, 1].Im, 12);
         }
     }
 }
