@@ -165,6 +165,8 @@ Partial Public NotInheritable Class PanelFrm
 			End If
 		End If
 
+        ' The procedures below are this program's own (Mode 0); AppLayout's pages share their numbers.
+        If ReportSettings.Mode <> 0 Then Exit Sub
         Select Case ProcIdNum
             Case 201, 202, 203
                 Select Case Index
@@ -224,7 +226,8 @@ Partial Public NotInheritable Class PanelFrm
 		End If
 
 		' This runs even while LayoutInProgress is set, so the 332 to 338 and 339 to 351 results
-		' refresh during layout too.
+		' refresh during layout too. Only this program's own procedures (Mode 0) have them.
+		If ReportSettings.Mode <> 0 Then Exit Sub
 		Select Case ProcIdNum
 		  Case 332, 335, 336, 337, 338
 				RefreshResults()
@@ -275,6 +278,7 @@ Partial Public NotInheritable Class PanelFrm
 			End If
 		End If
 
+		If ReportSettings.Mode <> 0 Then Exit Sub
 		Select Case ProcIdNum
 			Case 339, 351, 349, 350
                 Select Case Index
