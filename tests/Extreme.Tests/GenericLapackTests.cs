@@ -464,5 +464,37 @@ namespace Extreme.Tests
             Assert.Equal(2.0 / 3, hh[0, 0].Re, 12);
             Assert.Equal(-1.0 / 3, hh[0, 1].Im, 12);
         }
+
+        [Fact]
+        public void GenericProviderBlockedComplexCholeskySolves()
+        {
+            CoreImplementations<double>.Blas = new GenericBlas<double>();
+            var ops = new GenericLapack<double>();
+            // Order 90 is above the block size 64, so the blocks are updated by Hermitian rank-k
+            // products (A^H A). A(i,j) = i/(1+|i-j|) above the diagonal (conjugate below), 20 + i on
+            // it: the off-diagonal row sums stay below 9, so A is diagonally dominant and positive
+            // definite. b = A times ones.
+            const int n = 90;
+            foreach (var triangle in new[] { MatrixTriangle.Upper, MatrixTriangle.Lower })
+            {
+                var a = new Array2D<C>(n, n);
+                var b = new Array2D<C>(n, 1);
+                for (int i = 0; i < n; i++)
+                    for (int j = 0; j < n; j++)
+                    {
+                        C value = i == j ? new C(20 + i) : I * (i < j ? 1.0 : -1.0) / (1 + Math.Abs(i - j));
+                        a[i, j] = value;
+                        b[i, 0] += value;
+                    }
+                ops.CholeskyDecompose(triangle, n, a, out int info);
+                Assert.Equal(0, info);
+                ops.CholeskySolve(triangle, n, 1, a, b, out info);
+                for (int i = 0; i < n; i++)
+                {
+                    Assert.Equal(1.0, b[i, 0].Re, 10);
+                    Assert.Equal(0.0, b[i, 0].Im, 10);
+                }
+            }
+        }
     }
 }

@@ -390,7 +390,8 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
         private static void Syrk<U>(MatrixTriangle triangle, TransposeOperation trans, int n, int k, U alpha, Array2D<U> a, Array2D<U> b, bool second, U alpha2, U beta, bool conjugate, Array2D<U> c)
         {
             bool none = trans == TransposeOperation.None;
-            Func<Array2D<U>, int, int, U> el = (x, i, l) => none ? x[i, l] : x[l, i];
+            // For the Hermitian updates op(A) = A^H conjugates as it transposes.
+            Func<Array2D<U>, int, int, U> el = (x, i, l) => none ? x[i, l] : (conjugate ? Conj(x[l, i]) : x[l, i]);
             for (int j = 0; j < n; j++)
                 for (int i = 0; i < n; i++)
                 {
