@@ -1,5 +1,6 @@
 Imports Charting
 
+<Collection("Chart defaults")>
 Public Class ChartMetafileTests
     ' The chart defaults as the data window loads them. Its first start builds the lists and stores them, knowing
     ' "nothing stored" by hidden string 5584, which must be a number; without the table the loader stops there, so

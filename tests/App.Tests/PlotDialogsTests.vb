@@ -1,5 +1,6 @@
 Imports Charting
 
+<Collection("Chart defaults")>
 Public Class PlotDialogsTests
 
     <Fact>
