@@ -67,8 +67,10 @@ namespace Extreme
         }
 
         /// <summary>
-        /// The dual steepest-edge weights of the rows (the squared norms of the rows of the
-        /// inverse basis).
+        /// The weights of the rows for dual steepest-edge pricing (<see cref="NS"/>): 1 for each row
+        /// of the slack basis (the squared norms of its inverse's rows), moved with the positions
+        /// when the factorization reorders them. <see cref="IAB"/> prices with <see cref="HS"/> and
+        /// does not update them.
         /// </summary>
         public DenseVector get_DualWeights()
         {
