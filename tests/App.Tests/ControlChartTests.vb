@@ -55,4 +55,30 @@ Public Class ControlChartTests
         Assert.Equal(10 / 3.0 + 1.023 * 3, p.xbarUp(1), 2)
         Assert.Equal(10 / 3.0 - 1.023 * 3, p.xbarLow(1), 2)
     End Sub
+    <Fact>
+    Public Sub CapabilityIndicesUseSigmaFromTheMeanRange()
+        ' The same subgroups with specs 0 and 8: sigma = R-bar / d2 = 3 / 1.693 = 1.772, so
+        ' Cp = 8 / (6 * 1.772) = 0.752 and Cpk = (10/3 - 0) / (3 * 1.772) = 0.627, the nearer spec.
+        Dim analyzer As New CapabilityAnalyzer()
+        Dim p As New ChartDataModule.QCXbarParmsType
+        p.InputType = 1 : p.NumVars = 3 : p.RowStop = 3 : p.PrimaryMult = 3
+        p.LowerSpecFlag = -1 : p.LowerSpec = 0 : p.UpperSpecFlag = -1 : p.UpperSpec = 8
+        Using panel As New BRAVATRO.PanelFrm()
+            SetField(analyzer, "_chartParams", p)
+            SetField(analyzer, "_panelForm", panel)
+            SetField(analyzer, "_captions", Enumerable.Repeat("", 201).ToArray())
+            SetField(analyzer, "_valueItems", SubgroupColumns())
+            SetField(analyzer, "_labelIndex", 3)
+            SetField(analyzer, "_decimalPlaces", 42)
+            SetField(analyzer, "_levelCount", 1)
+            SetField(analyzer, "_alpha", 0.05)
+            ' The edges of the seven histogram bins, in sigmas from the mean.
+            SetField(analyzer, "_deviationArray", New Double() {0, 0, -2.5, -1.5, -0.5, 0.5, 1.5, 2.5})
+            RunStep(analyzer, "ComputeChartData")
+        End Using
+        p = CType(GetField(analyzer, "_chartParams"), ChartDataModule.QCXbarParmsType)
+        Dim sigma As Double = 3 / 1.693
+        Assert.Equal(8 / (6 * sigma), p.CpValues(1), 2)
+        Assert.Equal((10 / 3.0) / (3 * sigma), p.cpk(1), 2)
+    End Sub
 End Class
