@@ -28,6 +28,8 @@ End Class
 Public Class SurfacePlot3DFrm
     Inherits ChartFormatDialog
     Friend Frm As ChartStructures.ScatterPlotInType
+    ''' <summary>The surface's layout settings; its PlotSubType picks the defaults the dialog starts from.</summary>
+    Friend PlotSettings As ChartStructures.ScatterPlotType
 End Class
 
 ''' <summary>The dialog of a histogram (procedure 47); HistInitType is the start mode the panel sets before showing it.</summary>

@@ -282,13 +282,14 @@ Partial Module LineRenderer
     End Sub
 
     ''' <summary>
-    ''' Resets a single line: inactive, one solid line of width 1 in the given direction and color,
-    ''' no line ends, and every option and position at zero.
+    ''' Resets a line of groups (the pie's slice borders, read per slice group): inactive, the base
+    ''' line (group 0) solid, width 1, in the given direction and color, the groups' lines from the
+    ''' group defaults, no line ends, and every option and position at zero.
     ''' </summary>
     Public Sub Erase_Line(ByVal direction As _LineDirection, ByVal color As System.Drawing.Color, ByRef line As ChartStructures.LineType)
         line.Version = 0
         line.Active = 0
-        line.Line.Initialize(_ObjectNumType.One, direction, 1, color)
+        line.Line.Initialize(_ObjectNumType.Group, direction, 1, color)
         line.LineAddEnds.Erase_LineAddEndsType(0)
         line.Option1 = 0
         line.Option2 = 0

@@ -71,7 +71,7 @@ Namespace Charting
                     ' last slot and earlier names are kept.
                     numSheets += 1
                     ReDim Preserve metaFileNames(numSheets)
-                    metaFileNames(numSheets) = FileHelpers.BuildGraphicPath("\Chart", ".bmp")
+                    metaFileNames(numSheets) = FileHelpers.MakeMetaFileName("\Chart", ".bmp")
                     pieParms.MetaFileName = metaFileNames(numSheets)
                     pieParms.EditInteractive = CInt(variables(interactiveIndex).Values(0))
                     pieParms.Formtype = BRAVATRO.Enums._FormType.PieChartFrm

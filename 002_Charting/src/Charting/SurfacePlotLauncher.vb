@@ -62,16 +62,16 @@ Friend NotInheritable Class SurfacePlotLauncher
 			If ((sp3saves.EditInteractive <> 0)) And ReportSettings.BatchMode = False Then
                 AppContext.ChartFormFactory.SurfacePlot3DForm().PlotSettings.PlotSubType = CType(subType, BRAVATRO.Enums._PlotSubType)
                 With AppContext.ChartFormFactory.SurfacePlot3DForm()
-                    .InParms.SPL = CType(sp3saves.Clone, ChartStructures.SpInParmsType)
-                    .InParms.SPL.GraphicsInitType = 2
-                    .InParms.InString = inString
+                    .Frm.SPL = CType(sp3saves.Clone, ChartStructures.SpInParmsType)
+                    .Frm.SPL.GraphicsInitType = 2
+                    .Frm.InString = inString
                     ' Array Clone gives the dialog its own array object rather than the caller's
                     ' xyzData array.
-                    .InParms.XYZData = CType(xyzData.Clone, ChartStructures.PlotArrayType())
+                    .Frm.XYData = CType(xyzData.Clone, ChartStructures.PlotArrayType())
                     AppContext.ChartFormFactory.SurfacePlot3DForm().ShowDialog()
                     ' On cancel, the caller's inString stays unchanged.
                     If AppContext.ChartFormFactory.SurfacePlot3DForm().Cancelled = False Then
-                        inString = .InParms.InString
+                        inString = .Frm.InString
                     End If
                     AppContext.ChartFormFactory.SurfacePlot3DForm().Dispose()
                 End With
