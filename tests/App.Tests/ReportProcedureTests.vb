@@ -39,4 +39,15 @@ Public Class ReportProcedureTests
         Assert.Equal(-3, context.Results.MeanVector(1), 9)
     End Sub
 
+    <Fact>
+    Public Sub FactorialAnalysisStopsWhenItsRunCountIsNotAPowerOfTwo()
+        ' With no rows read the runs per value (0 / 0) are no power of two: the design check
+        ' leaves its message and the run ends with it in the notes, before any table.
+        Using panel As New BRAVATRO.PanelFrm()
+            Dim builder As New ReportTableBuilder()
+            builder.Run(27, PanelRecords(10), panel)
+            Assert.Equal(StringTable2.GetText(909851), panel.RichTextBox_Notes.Text)
+        End Using
+    End Sub
+
 End Class
