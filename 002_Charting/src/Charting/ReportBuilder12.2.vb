@@ -89,8 +89,8 @@ Partial Friend NotInheritable Class ReportBuilder12
 		Else
 			IntOption91 = 2
 		End If
-		TextOption27 = FormatHelpers.FormatCode(GraphItemArray(135).Values(0), IntOption91)
-		TextOption26 = FormatHelpers.FormatCode(GraphItemArray(136).Values(0), IntOption91)
+		TextOption27 = FormatHelpers.GetNumberFormat(GraphItemArray(135).Values(0), IntOption91)
+		TextOption26 = FormatHelpers.GetNumberFormat(GraphItemArray(136).Values(0), IntOption91)
 
 		IntOption90 = NextStepSize(CInt(MathHelper.ReadDouble(GraphItemArray(122).Values(0))))
 		IntOption89 = NextStepSize(CInt(MathHelper.ReadDouble(GraphItemArray(123).Values(0))))
