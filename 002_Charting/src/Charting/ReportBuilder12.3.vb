@@ -26,35 +26,35 @@ Partial Friend NotInheritable Class ReportBuilder12
 		TextOption23 = TextArray07(IntOption78)
 		TextOption22 = TextArray07(IntOption79)
 		TextOption21 = TextArray07(IntOption86)
-		ScatterPlotArray(2).Sun.NumXBins = IntOption90
-		ScatterPlotArray(2).Sun.NumYBins = IntOption89
-		ScatterPlotArray(2).Sun.NumZBins = IntOption88
-		ScatterPlotArray(2).Sun.Active = GraphItemArray(125).Options(0)
+		ScatterPlotArray(2).SunFlower.NumXBins = IntOption90
+		ScatterPlotArray(2).SunFlower.NumYBins = IntOption89
+		ScatterPlotArray(2).SunFlower.NumZBins = IntOption88
+		ScatterPlotArray(2).SunFlower.Active = GraphItemArray(125).Options(0)
 
 		ScatterInputB.vdecimals = GraphItemArray(IntOption79 * 4 + 10).Options(0)
 		ScatterInputB.hdecimals = GraphItemArray(IntOption78 * 4 + 10).Options(0)
 
-		ScatterPlotArray(2).PD.XMin = SeriesArray14(IntOption78)
-		ScatterPlotArray(2).PD.XMax = SeriesArray15(IntOption78)
-		ScatterPlotArray(2).PD.YMin = SeriesArray14(IntOption79)
-		ScatterPlotArray(2).PD.YMax = SeriesArray15(IntOption79)
-		PlotCalculations.ComputeAxisScale(ScatterPlotArray(2).PD.XMin, ScatterPlotArray(2).PD.XMax, ScatterPlotArray(2).PD.XMin, ScatterPlotArray(2).PD.XMax, 0)
-		PlotCalculations.ComputeAxisScale(ScatterPlotArray(2).PD.YMin, ScatterPlotArray(2).PD.YMax, ScatterPlotArray(2).PD.YMin, ScatterPlotArray(2).PD.YMax, 0)
-		ScatterPlotArray(2).PD.XAxisSet = 0
-		ScatterPlotArray(2).PD.YAxisSet = 0
-		ScatterPlotArray(2).PD.ZAxisSet = 0
+		ScatterPlotArray(2).PlotData.XMin = SeriesArray14(IntOption78)
+		ScatterPlotArray(2).PlotData.XMax = SeriesArray15(IntOption78)
+		ScatterPlotArray(2).PlotData.YMin = SeriesArray14(IntOption79)
+		ScatterPlotArray(2).PlotData.YMax = SeriesArray15(IntOption79)
+		PlotCalculations.ComputeAxisScale(ScatterPlotArray(2).PlotData.XMin, ScatterPlotArray(2).PlotData.XMax, ScatterPlotArray(2).PlotData.XMin, ScatterPlotArray(2).PlotData.XMax, 0)
+		PlotCalculations.ComputeAxisScale(ScatterPlotArray(2).PlotData.YMin, ScatterPlotArray(2).PlotData.YMax, ScatterPlotArray(2).PlotData.YMin, ScatterPlotArray(2).PlotData.YMax, 0)
+		ScatterPlotArray(2).PlotData.XAxisSet = 0
+		ScatterPlotArray(2).PlotData.YAxisSet = 0
+		ScatterPlotArray(2).PlotData.ZAxisSet = 0
 
 		' Runs after automatic scaling, so any limits it applies replace the computed ones.
-		PlotCalculations.ApplyAxisLimits(TextArray04(IntOption79), TextArray05(IntOption79), ScatterPlotArray(2).PD.YMin, ScatterPlotArray(2).PD.YMax, ScatterPlotArray(2).PD.YAxisSet)
-		PlotCalculations.ApplyAxisLimits(TextArray04(IntOption78), TextArray05(IntOption78), ScatterPlotArray(2).PD.XMin, ScatterPlotArray(2).PD.XMax, ScatterPlotArray(2).PD.XAxisSet)
-		PlotCalculations.CheckAxisRange(ScatterPlotArray(2).PD.YMin, ScatterPlotArray(2).PD.YMax)
-		PlotCalculations.CheckAxisRange(ScatterPlotArray(2).PD.XMin, ScatterPlotArray(2).PD.XMax)
+		PlotCalculations.ApplyAxisLimits(TextArray04(IntOption79), TextArray05(IntOption79), ScatterPlotArray(2).PlotData.YMin, ScatterPlotArray(2).PlotData.YMax, ScatterPlotArray(2).PlotData.YAxisSet)
+		PlotCalculations.ApplyAxisLimits(TextArray04(IntOption78), TextArray05(IntOption78), ScatterPlotArray(2).PlotData.XMin, ScatterPlotArray(2).PlotData.XMax, ScatterPlotArray(2).PlotData.XAxisSet)
+		PlotCalculations.CheckAxisRange(ScatterPlotArray(2).PlotData.YMin, ScatterPlotArray(2).PlotData.YMax)
+		PlotCalculations.CheckAxisRange(ScatterPlotArray(2).PlotData.XMin, ScatterPlotArray(2).PlotData.XMax)
 
-		RealOption73 = (ScatterPlotArray(2).PD.YMax - ScatterPlotArray(2).PD.YMin) / IntOption89
-		RealOption72 = (ScatterPlotArray(2).PD.XMax - ScatterPlotArray(2).PD.XMin) / IntOption90
+		RealOption73 = (ScatterPlotArray(2).PlotData.YMax - ScatterPlotArray(2).PlotData.YMin) / IntOption89
+		RealOption72 = (ScatterPlotArray(2).PlotData.XMax - ScatterPlotArray(2).PlotData.XMin) / IntOption90
 
 		IntOption77 = IntOption89 * IntOption90
-		ScatterPlotArray(2).PD.N = IntOption77
+		ScatterPlotArray(2).PlotData.N = IntOption77
 		IntOption75 = 0
 		AppHelpers.Tick()
 
@@ -67,11 +67,11 @@ Partial Friend NotInheritable Class ReportBuilder12
 		For IntOption74 = 0 To IntOption89 - 1
 			' Evaluates at cell centres, e.g. YMin 0, YMax 10 and 5 bins give a width of 2 and
 			' rows at 1, 3, 5, 7, 9.
-			RealOption71 = RealOption73 * (IntOption74 + 0.5) + ScatterPlotArray(2).PD.YMin
+			RealOption71 = RealOption73 * (IntOption74 + 0.5) + ScatterPlotArray(2).PlotData.YMin
 			AppHelpers.Tick()
 			For IntOption73 = 0 To IntOption90 - 1
 				IntOption75 = IntOption75 + 1
-				RealOption70 = RealOption72 * (IntOption73 + 0.5) + ScatterPlotArray(2).PD.XMin
+				RealOption70 = RealOption72 * (IntOption73 + 0.5) + ScatterPlotArray(2).PlotData.XMin
 
 				PlotArrayA = PlotArrayB
 				PlotArrayA.X = RealOption70
@@ -122,11 +122,11 @@ Partial Friend NotInheritable Class ReportBuilder12
 				PlotArrayA.Z = RealOption69
 				' ZMin and ZMax are only widened here and never reset, so they keep any range set
 				' before this call.
-				If RealOption69 < ScatterPlotArray(2).PD.ZMin Then
-					ScatterPlotArray(2).PD.ZMin = RealOption69
+				If RealOption69 < ScatterPlotArray(2).PlotData.ZMin Then
+					ScatterPlotArray(2).PlotData.ZMin = RealOption69
 				End If
-				If RealOption69 > ScatterPlotArray(2).PD.ZMax Then
-					ScatterPlotArray(2).PD.ZMax = RealOption69
+				If RealOption69 > ScatterPlotArray(2).PlotData.ZMax Then
+					ScatterPlotArray(2).PlotData.ZMax = RealOption69
 				End If
 				SeriesArray27(IntOption75) = PlotArrayA.X
 				SeriesArray28(IntOption75) = PlotArrayA.Y
