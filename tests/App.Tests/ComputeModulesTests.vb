@@ -85,4 +85,19 @@ Public Class ComputeModulesTests
         RandomizationTests.ComputeRegressionRandomizationTest(x, y, w, lr, Nothing)
         Assert.Equal(1.0, lr.ProbRand, 12)
     End Sub
+    <Fact>
+    Public Sub FitReportPredictsARationalModel()
+        ' Beta 1, 3, 4 with term 1 = x in the numerator and term 2 = 1/x in the denominator: at
+        ' x = 2 the fitted value is (1 + 3 * 2) / (1 + 4 * 0.5) = 7/3.
+        Dim fit As New CurveFit.CFitType
+        fit.FPT.NumParms = 3 : fit.FPT.InnNumerLimit = 1
+        fit.FPT.Beta = New Double() {0, 1, 3, 4}
+        fit.FPT.Model1 = New Integer() {0, 1, 2}
+        fit.FPT.Inn = New Integer() {0, 6, 2}
+        fit.FPT.Add = New Double() {0, 0, 0}
+        fit.FPT.Mult = New Double() {1, 1, 1}
+        fit.Row = 1 : fit.XTran = New Double() {0, 2}
+        FitReportWriter.ComputeFittedValue(fit)
+        Assert.Equal(7.0 / 3.0, fit.YYHat, 12)
+    End Sub
 End Class
