@@ -1,0 +1,66 @@
+Imports System.Reflection
+Imports Charting
+
+' The Michaelis-Menten fit (procedure 306): the class reads its panel and the data window, then
+' fits each group. Exact data from Vmax = 10 and Km = 2, y = 10 x / (2 + x).
+Public Class MichaelisMentenTests
+    Private Shared Function Member(target As Object, name As String) As FieldInfo
+        Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance)
+    End Function
+
+    Private Shared Sub RunStep(target As Object, name As String)
+        target.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, Type.EmptyTypes, Nothing).Invoke(target, Nothing)
+    End Sub
+
+    <Fact>
+    Public Sub ExactRatesGiveVmaxTenAndKmTwo()
+        ' x = 1, 2, 4, 8 give y = 10/3, 5, 20/3, 8. With U = y / x = 10/3, 5/2, 5/3, 1 every point
+        ' lies on y = 10 - 2 U, so the linearized estimate is Km 2 and Vmax 10 with no error
+        ' (MMCnt 4), and the least-squares search ends at the same Vmax and Km.
+        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
+        Dim xs() As Double = {1, 2, 4, 8}
+        Dim records(160) As PlotData.VariableInfo
+        For i As Integer = 0 To 160
+            records(i).Values = New Object() {""}
+        Next
+        records(1).Values(0) = "61" : records(3).Values(0) = "60"
+        ' Transform list entry 5 is form 6, the values unchanged; flag 0 takes the default
+        ' bounds and start of both parameters.
+        records(2).Values(0) = 5 : records(4).Values(0) = 5
+        records(151).Values(0) = 0 : records(155).Values(0) = 0
+        Dim mm As New BRAVATRO.MichaelisMenten()
+        Member(mm, "FieldTable").SetValue(mm, records)
+        ' Variables are named by column number up to the sheet's column count.
+        Dim columns As Integer = ReportSettings.SortColumnIndex
+        ReportSettings.SortColumnIndex = 100
+        Try
+            For r As Integer = 1 To 4
+                ExportHelpers.SetCellValueSafe(sheet, r, 60, xs(r - 1))
+                ExportHelpers.SetCellValueSafe(sheet, r, 61, 10 * xs(r - 1) / (2 + xs(r - 1)))
+            Next
+            RunStep(mm, "ReadInputs")
+            RunStep(mm, "ReadData")
+        Finally
+            ReportSettings.SortColumnIndex = columns
+            For r As Integer = 1 To 4
+                ExportHelpers.SetCellValueSafe(sheet, r, 60, "")
+                ExportHelpers.SetCellValueSafe(sheet, r, 61, "")
+            Next
+        End Try
+        ' The parameter rows are matched to the model by the letters A and B, which are hidden
+        ' strings (2624 and 2604); the table is not here, so the letters are put in.
+        Dim cf = CType(Member(mm, "CF").GetValue(mm), CurveFit.CFitType)
+        cf.Bound(1).Parm = "A" : cf.Bound(2).Parm = "B"
+        Member(mm, "CF").SetValue(mm, cf)
+        RunStep(mm, "FitGroups")
+        cf = CType(Member(mm, "CF").GetValue(mm), CurveFit.CFitType)
+        Dim cg = CType(Member(mm, "CG").GetValue(mm), CurveFit.CFGroupType())
+        Assert.Equal(1, cf.NGrps)
+        Assert.Equal(4, cg(1).NumObs)
+        Assert.Equal(2.0, cg(1).Km, 9)
+        Assert.Equal(10.0, cg(1).Vmax, 9)
+        Assert.Equal(4.0, cg(1).MMCnt)
+        Assert.Equal(10.0, cg(1).Beta(1), 4)
+        Assert.Equal(2.0, cg(1).Beta(2), 4)
+    End Sub
+End Class
