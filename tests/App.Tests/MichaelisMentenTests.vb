@@ -12,11 +12,8 @@ Public Class MichaelisMentenTests
         target.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, Type.EmptyTypes, Nothing).Invoke(target, Nothing)
     End Sub
 
-    <Fact>
-    Public Sub ExactRatesGiveVmaxTenAndKmTwo()
-        ' x = 1, 2, 4, 8 give y = 10/3, 5, 20/3, 8. With U = y / x = 10/3, 5/2, 5/3, 1 every point
-        ' lies on y = 10 - 2 U, so the linearized estimate is Km 2 and Vmax 10 with no error
-        ' (MMCnt 4), and the least-squares search ends at the same Vmax and Km.
+    ' Reads the panel and the sheet (x = 1, 2, 4, 8 with y = 10/3, 5, 20/3, 8) and fits.
+    Private Shared Function FittedExactRates() As BRAVATRO.MichaelisMenten
         Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
         Dim xs() As Double = {1, 2, 4, 8}
         Dim records(160) As PlotData.VariableInfo
@@ -53,7 +50,16 @@ Public Class MichaelisMentenTests
         cf.Bound(1).Parm = "A" : cf.Bound(2).Parm = "B"
         Member(mm, "CF").SetValue(mm, cf)
         RunStep(mm, "FitGroups")
-        cf = CType(Member(mm, "CF").GetValue(mm), CurveFit.CFitType)
+        Return mm
+    End Function
+
+    <Fact>
+    Public Sub ExactRatesGiveVmaxTenAndKmTwo()
+        ' With U = y / x = 10/3, 5/2, 5/3, 1 every point lies on y = 10 - 2 U, so the linearized
+        ' estimate is Km 2 and Vmax 10 with no error (MMCnt 4), and the least-squares search ends
+        ' at the same Vmax and Km.
+        Dim mm = FittedExactRates()
+        Dim cf = CType(Member(mm, "CF").GetValue(mm), CurveFit.CFitType)
         Dim cg = CType(Member(mm, "CG").GetValue(mm), CurveFit.CFGroupType())
         Assert.Equal(1, cf.NGrps)
         Assert.Equal(4, cg(1).NumObs)
@@ -62,5 +68,32 @@ Public Class MichaelisMentenTests
         Assert.Equal(4.0, cg(1).MMCnt)
         Assert.Equal(10.0, cg(1).Beta(1), 4)
         Assert.Equal(2.0, cg(1).Beta(2), 4)
+    End Sub
+
+    <Fact>
+    Public Sub KmVmaxSectionReportsVmaxUnderTheFitsTitle()
+        Dim mm = FittedExactRates()
+        Dim frm As New BRAVATRO.OutputFrm(DpiScaler.SizeMode.Normal, 1)
+        frm.StartOutputFrm()
+        ReportSettings.EditorHost = frm
+        Dim cf = CType(Member(mm, "CF").GetValue(mm), CurveFit.CFitType)
+        cf.FmtB = "0.000"
+        Dim rulers(3) As PlotData.RulerType
+        Dim he As New PlotData.HeType
+        he.PageTitle.Title = "Michaelis-Menten" : he.FirstTopTitle = 1
+        Dim args() As Object = {&H14, 1, cf, Member(mm, "CG").GetValue(mm), he, rulers}
+        ' The section names the Y variable by its label in the sheet's label list.
+        Dim labels() As String = ReportSettings.ColumnLabels
+        ReportSettings.ColumnLabels = New String(100) {}
+        Try
+            mm.GetType().GetMethod("Report", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mm, args)
+        Finally
+            ReportSettings.ColumnLabels = labels
+        End Try
+        Dim text As String = frm.textControl1.Text
+        ' The title block: the section title, then the model line of the group.
+        Dim title As String = StringTable2.GetText(1018972)
+        Assert.True(text.IndexOf(title) >= 0 And text.IndexOf(title) < text.IndexOf("10.000"), text)
+        Assert.Contains("2.000", text)
     End Sub
 End Class
