@@ -54,7 +54,7 @@ Private Sub ComputeTotals()
 
 		Totals.TerminateFlag = CellGrid(220).Values(0)
 		' Cleared here so the checks below react only to a flag raised by ComputeCrossTab or
-		' GetMatrixNames.
+		' IntPwr.
 		_crossTab.ErrorFlag = 0
 
 		ComputeCrossTab()
@@ -63,7 +63,7 @@ Private Sub ComputeTotals()
 		If (_crossTab.ErrorFlag <> 0) Then
 			Exit Sub
 		End If
-		GetMatrixNames()
+		IntPwr()
 		If (_crossTab.ErrorFlag <> 0) Then
 			Exit Sub
 		End If

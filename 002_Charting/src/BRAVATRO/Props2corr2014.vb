@@ -35,6 +35,13 @@ Partial Public NotInheritable Class Props2corr2014
 	Private Widths() As Integer
 	Private Limit As Integer
 
+	' The rulers of the output sections: ruler 1 for the section titles, ruler 2 for the title
+	' lines (the tables set their own rulers from preset widths).
+	Private Sub LoadRulers()
+		Charting.ReportPrinter.SetTabStops(_rulers(1), 7, 0.5, 2, 2.75, 3.75, 4.75, 5.75, 6.75, 0, 0, 0, 0, 0, 0, 0)
+		Charting.ReportPrinter.SetTabStops(_rulers(2), 7, 0.5, 1.5, 2.75, 4.0#, 5.25, 6.5, 7.0#, 0, 0, 0, 0, 0, 0, 0)
+	End Sub
+
 	Private Sub PopulateReport()
 
 		' A value above zero in cell 91 turns the column option on. Otherwise both column indices
@@ -123,7 +130,13 @@ Partial Public NotInheritable Class Props2corr2014
 	Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
 		CellGrid = Records
 		Panel = Frm
-		IntPwr()
+		Limit = ProcIdNum
+		' The four counts of the paired table, as the panel's labels read them (cells 1 to 4).
+		Totals.InputValues.Cell11 = Charting.MathHelper.ReadDouble(Records(1).Values(0)) : Totals.InputValues.Value1 = Totals.InputValues.Cell11
+		Totals.InputValues.Cell12 = Charting.MathHelper.ReadDouble(Records(2).Values(0)) : Totals.InputValues.Value2 = Totals.InputValues.Cell12
+		Totals.InputValues.Cell21 = Charting.MathHelper.ReadDouble(Records(3).Values(0)) : Totals.InputValues.Value3 = Totals.InputValues.Cell21
+		Totals.InputValues.Cell22 = Charting.MathHelper.ReadDouble(Records(4).Values(0)) : Totals.InputValues.Value4 = Totals.InputValues.Cell22
+		ReDim _rulers(15)
 		ConfigureTable()
 		ComputeTotals()
 	End Sub
