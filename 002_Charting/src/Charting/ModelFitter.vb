@@ -223,7 +223,7 @@ Namespace Charting
                 ' Repeats while Mlr_RemoveFixed returns a positive K0. A pass that leaves the
                 ' model unchanged forces K0 to 0, ending the loop.
                 Call AppHelpers.Tick()
-                NewModel = ModelStringOps.Mlr_RemoveFixed(X.OutModel, X.MaxOrder, K0, X.FormError)
+                NewModel = ModelStringOps.Mlr_RemoveFixed(X.OutModel, X.MaxOrder, K0, X.FormError, NumFixed, TD_Vars)
                 If Len(X.FormError) > 0 Then Exit Sub
                 NewModel = ModelStringOps.Parse_RemoveParens(NewModel)
                 NewModel = ModelStringOps.Parse_SqCross(NewModel)
