@@ -102,11 +102,11 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
 
                     // First, we find the least squares solution for the "triangular" part.
                     var qtb = outcomes.ToDenseVector();
-                    var c = decomp.OrthogonalFactor.Solve(qtb);
+                    var c = decomp.OrthogonalFactor.Solve(qtb, true);
 
                     // Then, we use backsubstitution to find the final solution.
                     solution = qtb.GetSubvector(0, observations.ColumnCount - 1).ToDenseVector();
-                    residualSumSquared = qtb.GetSubvector(observations.ColumnCount, qtb.Length - observations.ColumnCount).NormSquared();
+                    residualSumSquared = qtb.GetSubvector(observations.ColumnCount, qtb.Length - 1).NormSquared();
                     var solVect = decomp.UpperTriangularFactor.Solve(solution, true);
                     break;
 

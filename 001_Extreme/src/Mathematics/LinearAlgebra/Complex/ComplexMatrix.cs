@@ -110,6 +110,17 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
             return left.Multiply(right);
         }
 
+        /// <summary>
+        /// The product of a vector with a matrix, as the <c>*</c> operator forms it: the conjugate
+        /// transpose of the matrix times the vector, in a new vector.
+        /// </summary>
+        public static ComplexDenseVector Multiply(ComplexVector vector, ComplexMatrix matrix)
+        {
+            if (ReferenceEquals(matrix, null))
+                throw new ArgumentNullException("matrix");
+            return matrix.AddProductToVector(DoubleComplex.One, vector, TransposeOperation.ConjugateTranspose, DoubleComplex.Zero, null);
+        }
+
         #endregion
 
         #region Size, attributes and elements
@@ -797,6 +808,16 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
         public virtual ComplexLUDecomposition GetLUDecomposition(bool overwriteMatrix)
         {
             return new ComplexLUDecomposition(this, overwriteMatrix);
+        }
+
+        public ComplexQRDecomposition GetQRDecomposition()
+        {
+            return new ComplexQRDecomposition(this, false);
+        }
+
+        public ComplexSingularValueDecomposition GetSingularValueDecomposition(SingularValueDecompositionFactors factors, bool overwriteMatrix)
+        {
+            return new ComplexSingularValueDecomposition(this, factors, overwriteMatrix);
         }
 
         public ComplexCholeskyDecomposition GetCholeskyDecomposition()

@@ -249,6 +249,40 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
         }
 
         /// <summary>
+        /// The elements from <paramref name="startIndex"/> to <paramref name="endIndex"/> (inclusive).
+        /// </summary>
+        public ComplexVector GetSubvector(int startIndex, int endIndex)
+        {
+            return GetSubvector(startIndex, endIndex, 1);
+        }
+
+        /// <summary>
+        /// The sum of the squared moduli of the elements, the square of the two-norm.
+        /// </summary>
+        public double NormSquared()
+        {
+            double sum = 0;
+            for (int i = 0; i < length; i++)
+            {
+                DoubleComplex value = GetValue(i);
+                sum += value.Re * value.Re + value.Im * value.Im;
+            }
+            return sum;
+        }
+
+        /// <summary>
+        /// The difference of two vectors in a new vector.
+        /// </summary>
+        public static ComplexVector operator -(ComplexVector left, ComplexVector right)
+        {
+            if (ReferenceEquals(left, null))
+                throw new ArgumentNullException("left");
+            ComplexDenseVector result = left.ToDenseVector();
+            result.Add(-DoubleComplex.One, right);
+            return result;
+        }
+
+        /// <summary>
         /// The elements from <paramref name="startIndex"/> to <paramref name="endIndex"/>
         /// (inclusive), every <paramref name="stride"/>th one; the base implementation copies
         /// them.
