@@ -8,8 +8,10 @@ Partial Public NotInheritable Class PanelFrm
     Partial Private Sub RunProcedure()
     End Sub
 
-    ' The Calculate menu (InitializeMenus joins it) runs the procedure.
+    ' The Calculate menu (InitializeMenus joins it) runs the procedure; as the panel's other handlers,
+    ' only on this program's own panels (ReportSettings.Mode 0: the other program calculates its own).
     Private Sub OnCalculateMenuClick(ByVal sender As Object, ByVal e As EventArgs)
+        If ReportSettings.Mode <> 0 Then Exit Sub
         RunProcedure()
     End Sub
 
