@@ -100,4 +100,39 @@ Public Class ComputeModulesTests
         FitReportWriter.ComputeFittedValue(fit)
         Assert.Equal(7.0 / 3.0, fit.YYHat, 12)
     End Sub
+    <Fact>
+    Public Sub DemingRegressionSlopeAndItsStandardError()
+        ' x = 1, 2, 3, 4 and y = 1, 3, 2, 4 with error ratio 1: Sxx = Syy = 5, Sxy = 4, so the
+        ' slope is (0 + sqrt(4 * 16)) / 8 = 1, the intercept 0 and r = 0.8; the approximate slope
+        ' SE is sqrt(1 * (1 - 0.64) / 0.64 / 2) = 0.530330.
+        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
+        Dim ys() As Double = {1, 3, 2, 4}
+        For r As Integer = 1 To 4
+            ExportHelpers.SetCellValueSafe(sheet, r, 52, CDbl(r))
+            ExportHelpers.SetCellValueSafe(sheet, r, 53, ys(r - 1))
+        Next
+        Dim reg As New DemingModel.DemingRegType
+        reg.NumYVars = 1 : reg.NumXVars = 1 : reg.Alpha_CI = 0.05
+        ReDim reg.YVars(1) : ReDim reg.XVars(1)
+        reg.YVars(1).Var.VarNo = 53 : reg.XVars(1).Var.VarNo = 52
+        Dim writer As New DemingReportWriter()
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Try
+            Using panel As New BRAVATRO.PanelFrm()
+                GetType(DemingReportWriter).GetField("_regression", flags).SetValue(writer, reg)
+                GetType(DemingReportWriter).GetField("_panelForm", flags).SetValue(writer, panel)
+                GetType(DemingReportWriter).GetMethod("RunRegression", flags).Invoke(writer, Nothing)
+            End Using
+        Finally
+            For r As Integer = 1 To 4
+                ExportHelpers.SetCellValueSafe(sheet, r, 52, "")
+                ExportHelpers.SetCellValueSafe(sheet, r, 53, "")
+            Next
+        End Try
+        reg = CType(GetType(DemingReportWriter).GetField("_regression", flags).GetValue(writer), DemingModel.DemingRegType)
+        Assert.Equal(4, reg.Group(1).N)
+        Assert.Equal(1.0, reg.Group(1).Beta(1), 9)
+        Assert.Equal(0.0, reg.Group(1).Beta(0), 9)
+        Assert.Equal(Math.Sqrt(0.28125), reg.Group(1).BetaSE(1), 9)
+    End Sub
 End Class
