@@ -135,4 +135,20 @@ Public Class ComputeModulesTests
         Assert.Equal(0.0, reg.Group(1).Beta(0), 9)
         Assert.Equal(Math.Sqrt(0.28125), reg.Group(1).BetaSE(1), 9)
     End Sub
+    <Fact>
+    Public Sub LackOfFitFromReplicatedX()
+        ' x = 1, 1, 2, 2, 3 and y = 2, 4, 3, 5, 6: the replicate pairs give pure-error SS 2 + 2 = 4
+        ' on 2 df. With SSE 7 on 3 df the lack of fit is 3 on 1 df, F = 3 / 2 = 1.5, and for
+        ' F(1, 2) the upper tail is 1 - sqrt(1.5 / 3.5) = 0.345346.
+        Dim x() As Double = {0, 1, 1, 2, 2, 3}
+        Dim y() As Double = {0, 2, 4, 3, 5, 6}
+        Dim w(5) As Double
+        Dim lr As New DemingModel.LinRegType
+        lr.N = 5 : lr.df = 3 : lr.SSE = 7 : lr.MSE = 7.0 / 3.0
+        BootstrapRegression.ComputePureError(x, y, w, lr)
+        Assert.Equal(2, lr.PureErrorNG)
+        Assert.Equal(4.0, lr.PureErrorSS, 12)
+        Assert.Equal(1.5, lr.PureErrorF, 12)
+        Assert.Equal(1 - Math.Sqrt(1.5 / 3.5), lr.PureErrorPr, 6)
+    End Sub
 End Class
