@@ -47,8 +47,8 @@ Partial Friend NotInheritable Class ReportBuilder12
 		' Runs after automatic scaling, so any limits it applies replace the computed ones.
 		PlotCalculations.ApplyAxisLimits(TextArray04(IntOption79), TextArray05(IntOption79), ScatterPlotArray(2).PlotData.YMin, ScatterPlotArray(2).PlotData.YMax, ScatterPlotArray(2).PlotData.YAxisSet)
 		PlotCalculations.ApplyAxisLimits(TextArray04(IntOption78), TextArray05(IntOption78), ScatterPlotArray(2).PlotData.XMin, ScatterPlotArray(2).PlotData.XMax, ScatterPlotArray(2).PlotData.XAxisSet)
-		PlotCalculations.CheckAxisRange(ScatterPlotArray(2).PlotData.YMin, ScatterPlotArray(2).PlotData.YMax)
-		PlotCalculations.CheckAxisRange(ScatterPlotArray(2).PlotData.XMin, ScatterPlotArray(2).PlotData.XMax)
+		PlotCalculations.ExpandAxisRange(ScatterPlotArray(2).PlotData.YMin, ScatterPlotArray(2).PlotData.YMax, 0)
+		PlotCalculations.ExpandAxisRange(ScatterPlotArray(2).PlotData.XMin, ScatterPlotArray(2).PlotData.XMax, 0)
 
 		RealOption73 = (ScatterPlotArray(2).PlotData.YMax - ScatterPlotArray(2).PlotData.YMin) / IntOption89
 		RealOption72 = (ScatterPlotArray(2).PlotData.XMax - ScatterPlotArray(2).PlotData.XMin) / IntOption90

@@ -355,11 +355,12 @@ Partial Friend NotInheritable Class ReportBuilder12
         GraphItemArray = Records
         _panelForm = Frm
         ConfigureContourPlot()
-        WriteNotes()
         RunContourCalculation()
         BackSubstitute()
         Run()
         RunAnalysis()
+        ' WriteNotes sorts the residuals RunAnalysis computes, so it follows it.
+        WriteNotes()
         ComputeRankStatistics()
         WriteReport2()
     End Sub
