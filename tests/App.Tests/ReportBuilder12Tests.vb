@@ -1,0 +1,79 @@
+Imports System.Reflection
+Imports Charting
+
+' Response-surface report rows (ReportBuilder12) and stepwise discriminant steps (GridBuilder),
+' run on small figures set straight into their fields.
+Public Class ReportBuilder12Tests
+    Private Shared Sub SetField(target As Object, name As String, value As Object)
+        target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(target, value)
+    End Sub
+
+    Private Shared Function GetField(target As Object, name As String) As Object
+        Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
+    End Function
+
+    Private Shared Sub RunStep(target As Object, name As String)
+        target.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, Nothing)
+    End Sub
+
+    <Fact>
+    Public Sub AnovaRowsTestTermsAgainstTheResidualAndSkipEmptyKinds()
+        ' Linear terms: SS 12 on 2 df, residual mean square 2 on 6 df, total SS 24. MS 6, F 3,
+        ' P(F(2,6) > 3) = (1 + 2*3/6)^-3 = 0.125, share 0.5. The residual row (SS 12 on 6 df) has
+        ' MS 2 and no test; kinds with no terms (0 df) are not written.
+        Dim frm As New BRAVATRO.OutputFrm(DpiScaler.SizeMode.Normal, 1)
+        frm.StartOutputFrm()
+        ReportSettings.EditorHost = frm
+        Dim rb As New ReportBuilder12()
+        Dim texts(99) As String
+        For i As Integer = 0 To 99
+            texts(i) = "m" & i
+        Next
+        SetField(rb, "_messageTexts", texts)
+        SetField(rb, "HeatTypeValue", New PlotData.HeType With {.FirstSectionTitle = 1})
+        SetField(rb, "IntOption91", 2)
+        SetField(rb, "RealOption47", 12.0)
+        SetField(rb, "RealOption37", 2.0)
+        SetField(rb, "RealOption01", 2.0)
+        SetField(rb, "RealOption02", 6.0)
+        SetField(rb, "RealOption66", 24.0)
+        SetField(rb, "RealOption64", 12.0)
+        SetField(rb, "AvailableCapacity", 6.0)
+        RunStep(rb, "WriteDetailFields")
+        ReportPrinter.Commit(CType(GetField(rb, "HeatTypeValue"), PlotData.HeType))
+        Dim text As String = frm.textControl1.Text
+        Assert.Contains("m52" & vbTab & "2" & vbTab & "12" & vbTab & "6" & vbTab & "3" & vbTab & "0.125" & vbTab & "0.5", text)
+        Assert.Contains("m61" & vbTab & "6" & vbTab & "12" & vbTab & "2" & vbTab & vbTab & vbTab & "0.5", text)
+        Assert.DoesNotContain("m53", text)
+    End Sub
+
+    <Fact>
+    Public Sub EnteringAVariableGivesItsFToRemove()
+        ' Two groups (1 between df), 10 subjects. Total matrix T = [4 2; 2 3], within W = [2 1; 1 2]
+        ' in packed cells 2..4. Sweeping variable 1 leaves 1/4 and 1/2 on its diagonal, so its
+        ' partial lambda is (1/4)/(1/2) = 0.5 and the overall lambda 1 becomes 0.5. F to remove =
+        ' (1 - 0.5) * (10 - 1 - 1) / (0.5 * 1) = 8. The other variable's T cell becomes 3 - 2*2/4 = 2.
+        Dim gb As New GridBuilder()
+        SetField(gb, "Values", New Double(1, 4) {{0, 0, 0, 0, 0}, {0, 0, 4, 2, 3}})
+        SetField(gb, "Weights2", New Double(1, 4) {{0, 0, 0, 0, 0}, {0, 0, 2, 1, 2}})
+        SetField(gb, "Factors2", New Double(1, 4) {{0, 0, 0, 0, 0}, {0, 0, 4, 2, 3}})
+        SetField(gb, "_columnTotal", 2)
+        SetField(gb, "VisitState", New Integer() {0, 0, 0})
+        SetField(gb, "StartIndex", 1)
+        RunStep(gb, "EliminatePivot")
+        Assert.Equal(2.0, CType(GetField(gb, "Values"), Double(,))(1, 4), 9)
+
+        SetField(gb, "_rowIndex", 1)
+        SetField(gb, "_finalRatio", 1.0)
+        SetField(gb, "_limitValues", New Double() {0, 4, 3})
+        SetField(gb, "Defaults", New Integer() {10, 5, 5})
+        SetField(gb, "_activeRowCount", 1)
+        SetField(gb, "ExtraRows", 1)
+        SetField(gb, "_minCost", 1.0E+30)
+        SetField(gb, "_factors", New StatisticalTypes.FactorType(2) {})
+        RunStep(gb, "EvaluateSection")
+        Assert.Equal(8.0, CDbl(GetField(gb, "_utilization")), 9)
+        Assert.Equal(0.5, CDbl(GetField(gb, "_finalRatio")), 9)
+        Assert.Equal(8.0, CDbl(GetField(gb, "_minCost")), 9)
+    End Sub
+End Class
