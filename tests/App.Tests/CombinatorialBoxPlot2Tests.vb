@@ -50,19 +50,19 @@ Public Class CombinatorialBoxPlot2Tests
 
     <Fact>
     Public Sub FactorGroupsSplitAColumnByTheGroupingValue()
-        ' Rows 1 to 5 of columns 60 (values 1, 4, 2, 8, 6) and 61 (groups a, b, a, b, a): group a
+        ' Rows 1 to 5 of columns 83 (values 1, 4, 2, 8, 6) and 84 (groups a, b, a, b, a): group a
         ' holds 1, 2, 6 (N 3, sum 9), group b 4, 8 (N 2, sum 12).
         Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
         Dim values() As Double = {1, 4, 2, 8, 6}
         Dim groups() As String = {"a", "b", "a", "b", "a"}
         For r As Integer = 1 To 5
-            ExportHelpers.SetCellValueSafe(sheet, r, 60, values(r - 1))
-            ExportHelpers.SetCellValueSafe(sheet, r, 61, groups(r - 1))
+            ExportHelpers.SetCellValueSafe(sheet, r, 83, values(r - 1))
+            ExportHelpers.SetCellValueSafe(sheet, r, 84, groups(r - 1))
         Next
         Dim y(0) As StatisticalTypes.FactorType
-        y(0).Var.VarNo = 60 : y(0).VarName = "Y"
+        y(0).Var.VarNo = 83 : y(0).VarName = "Y"
         Dim g(1) As StatisticalTypes.FactorType
-        g(1).Var.VarNo = 61 : g(1).VarName = "G"
+        g(1).Var.VarNo = 84 : g(1).VarName = "G"
         g(1).Var.InternalType = BRAVATRO.Enums._InternalType.Text
         g(1).Var.DataType = ValueModule.DataKind.Text2
         Dim table(2, 1) As Object
@@ -84,6 +84,10 @@ Public Class CombinatorialBoxPlot2Tests
             SetField(b, "_sampleCount", 5)
             RunStep(b, "ReadFactorGroups")
         End Using
+        For r As Integer = 1 To 5
+            ExportHelpers.SetCellValueSafe(sheet, r, 83, "")
+            ExportHelpers.SetCellValueSafe(sheet, r, 84, "")
+        Next
         Dim one = CType(GetField(b, "_groupOneStats"), TestResultTypes.MeanType)
         Dim two = CType(GetField(b, "_groupTwoStats"), TestResultTypes.MeanType)
         Assert.Equal(3.0, one.N) : Assert.Equal(9.0, one.Mean)
