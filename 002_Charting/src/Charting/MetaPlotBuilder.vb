@@ -31,7 +31,7 @@ Partial Module MetaPlotBuilder
             rowInfo.Title = title
             rowInfo.Footnote = footnote
             mode = 1
-            ListParser.LoadPlotSettings(mode, plots, plotInput, variables, rowInfo)
+            ListParser.ParsePlotSettings(mode, plots, plotInput, variables, rowInfo)
             If plotMake.Title2 > "" Then plots(1).Labs.Title2(2).Text = plotMake.Title2
             If plotMake.VDecimalActive Then
                 plots(1).Axis(0).Ref.DecimalsIn = plotMake.VdecimalValue
@@ -39,8 +39,8 @@ Partial Module MetaPlotBuilder
             End If
             AppHelpers.Tick()
             mode = 1
-            ' Runs LoadPlotSettings again, after the title and decimal overrides above.
-            ListParser.LoadPlotSettings(mode, plots, plotInput, variables, rowInfo)
+            ' Runs ParsePlotSettings again, after the title and decimal overrides above.
+            ListParser.ParsePlotSettings(mode, plots, plotInput, variables, rowInfo)
             plots(1).Axis(0).Ref.Type = 1
             plots(1).Axis(1).Ref.Type = 1
             plots(1).Axis(0).GridMinor.Active = 0
@@ -93,23 +93,23 @@ Partial Module MetaPlotBuilder
             ' The Y axis runs from 0 to the row count, so each row's Position puts it on its own
             ' line.
             plots(1).PlotData.YMax = numRows
-            ChartAxisHelpers.SetupPage(drawHandle, plots(1), symbols, plotFont, symbolWidth, pageText)
-            ChartAxisHelpers.ApplySubtitles(plots(1), subs)
+            ChartAxisHelpers.BeginPlot(drawHandle, plots(1), symbols, plotFont, symbolWidth, pageText)
+            ChartAxisHelpers.ApplySubsettings(plots(1), subs)
             ChartAxisHelpers.DrawAxes(drawHandle, plots(1))
-            ChartAxisHelpers.DrawTitles(drawHandle, plots(1))
+            ChartAxisHelpers.DrawAxisLabels(drawHandle, plots(1))
             ' Symbol sizes are set after the page and axes are laid out, and before the points are
             ' drawn. The legend is drawn after the points.
             ChartAxisHelpers.ComputeSymbolSizes(plots(1), symbols, symbolWidth)
             DrawDataPoints(drawHandle, points, plots(1), symbols)
             If plots(1).Meta.ShowLegend Then LegendLayout.DrawLegend(drawHandle, plots(1), symbols)
             mode = 2
-            ChartAxisHelpers.FinishPage(mode, drawHandle, pictureId, plots(1).Meta.RightEdge, plots(1).Meta.Bottom, pageText)
+            ChartAxisHelpers.DrawFrame(mode, drawHandle, pictureId, plots(1).Meta.RightEdge, plots(1).Meta.Bottom, pageText)
             Dim folderText = StringTable2.GetText(1018418)
             Dim nameText = StringTable2.GetText(533572)
             fileName = FileHelpers.MakeMetaFileName(folderText, nameText)
-            ChartAxisHelpers.SavePicture(pictureId, fileName, plotInput.PictureSizeFlag)
+            ChartAxisHelpers.SaveMetafile(pictureId, fileName, plotInput.PictureSizeFlag)
             ' The picture is released right after saving, so only the file name is returned.
-            ChartAxisHelpers.ReleasePicture(pictureId)
+            ChartAxisHelpers.EndPlot(pictureId)
             result = fileName
         End If
         Return result
@@ -138,7 +138,7 @@ Partial Module MetaPlotBuilder
         If plot.PlotData.NumGroupVars > 0 Or plot.PlotData.Overlay > 0 Then numGroups = plot.Legend.NumGroups Else numGroups = 1
         If plot.PlotData.DataLabelVar Then
             plot.Labs.DataPoint.Font.Size = plot.Axis(0).Ref.Label.Font.Size
-            ChartAxisHelpers.GetFontHeight(plot.Labs.DataPoint.Font, labelHeight)
+            ChartAxisHelpers.GetFontColor(plot.Labs.DataPoint.Font, labelHeight)
         End If
         Dim groupStarts() As Integer
         Dim legendSymbols() As ChartStructures.SymType
@@ -147,10 +147,10 @@ Partial Module MetaPlotBuilder
         ReDim connLines(1), spareLines1(1)
         ReDim spareLines2(1), dataLines(1), extraLines(1)
         ReportSettings.SegmentIndex = 0
-        AxisGeometry.BuildLineGroups(plot.ConnLine, connLines, numGroups, plot, symbols)
+        AxisGeometry.InitLineTypes(plot.ConnLine, connLines, numGroups, plot, symbols)
         ReportSettings.SegmentIndex = 0
-        AxisGeometry.BuildLineGroups(plot.DataLine(0), dataLines, numGroups, plot, symbols)
-        AxisGeometry.BuildLineGroups(plot.DataLine(2), extraLines, numGroups, plot, symbols)
+        AxisGeometry.InitLineTypes(plot.DataLine(0), dataLines, numGroups, plot, symbols)
+        AxisGeometry.InitLineTypes(plot.DataLine(2), extraLines, numGroups, plot, symbols)
         Dim symbolSize, lowX, centerX, highX As Integer
         Dim high, low, center As Double
         Dim labelX, pointY As Integer
