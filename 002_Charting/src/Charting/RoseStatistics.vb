@@ -1193,12 +1193,12 @@ Partial Module RoseStatistics
                     'Update Meta Data
                     .Legend.NumGroups = .PlotData.NumGroups
 
-                    .Labs.Title1(2).Color = ReportSettings.clrBlack(0)
-                    .Labs.Title1(2).Font = ReportSettings.FontT
+                    .Labs.Title1(2).Color = ColorTranslator.ToOle(ReportSettings.clrBlack(0))
+                    .Labs.Title1(2).Font = ReportSettings.PlotFontDefaults
                     .Labs.Title2(2) = .Labs.Title1(2)
                     .Labs.Title2(3) = .Labs.Title1(2)
                     .Labs.Title1(3) = .Labs.Title1(2)
-                    .Legend.Label.Font.FontName = ReportSettings.FontT.FontName
+                    .Legend.Label.Font.FontName = ReportSettings.PlotFontDefaults.FontName
                 End With
             Case 2
                 With Legend
@@ -1228,10 +1228,10 @@ Partial Module RoseStatistics
                     Call ChartAxisHelpers.PrintLegendText(0, IFontLeg, legendStyle, .Meta.RightEdge, .Meta.Bottom, FontName)
                     Call AxisGeometry.SetLegendFont(IFontLeg, Legend)
 
-                    FontLeg.FontName = ReportSettings.FontT.FontName
+                    FontLeg.FontName = ReportSettings.PlotFontDefaults.FontName
                     ' Font size is Radius * 3/42, so a radius of 140 gives 10.
                     FontLeg.Size = CInt(Symbols(1).Radius / 42 * 3)
-                    Call ChartAxisHelpers.cmdLegendFont(FontLeg, FontNum)
+                    Call ChartAxisHelpers.GetFontColor(FontLeg, FontNum)
 
                     ReportSettings.TitleL = ""
                     ReportSettings.TextX = ""
@@ -1353,8 +1353,8 @@ Partial Module RoseStatistics
 
             pen = ChartAxisHelpers.GetPen(Legend.Axis(0).Color, 0, Legend.Axis(0).Width)
 
-            Call ChartAxisHelpers.cmdLegendFont(Legend.Axis(0).Ref.Label.Font, fontY)
-            Call ChartAxisHelpers.cmdLegendFont(Legend.Axis(1).Ref.Label.Font, fontX)
+            Call ChartAxisHelpers.GetFontColor(Legend.Axis(0).Ref.Label.Font, fontY)
+            Call ChartAxisHelpers.GetFontColor(Legend.Axis(1).Ref.Label.Font, fontX)
 
             formatY = PlotCalculations.BuildNumberFormatFromDigits(Legend.Axis(0).Ref.DecimalsIn, Legend.Axis(0).Ref.Characters, True)
             formatX = PlotCalculations.BuildNumberFormatFromDigits(Legend.Axis(1).Ref.DecimalsIn, Legend.Axis(1).Ref.Characters, True)
@@ -1420,7 +1420,7 @@ Partial Module RoseStatistics
                         x0 = CInt((RoseData(k, i).CosOff * tempRadius - Legend.PlotData.XMin) * Legend.Xfactor + Legend.Meta.AxisLoc(0))
                         y0 = CInt((RoseData(k, i).SinOff * tempRadius - Legend.PlotData.YMin) * Legend.Yfactor + Legend.Meta.AxisLoc(3))
                         'Draw Symbol on Rose Diagram
-                        Call AxisGeometry.d_APIPolySymbol(N, x0, y0, SPSym(k), 60)
+                        Call AxisGeometry.DrawSymbol(N, x0, y0, SPSym(k), 60)
                     Next m
                 Next k
             Next i
@@ -1598,7 +1598,7 @@ Partial Module RoseStatistics
                 ' when bars are shown.
                 x1 = CInt((tempCosOff * Rose.RoseRadius * 0.95 - Legend.PlotData.XMin) * Legend.Xfactor + Legend.Meta.AxisLoc(0))
                 y1 = CInt((tempSinOff * Rose.RoseRadius * 0.95 - Legend.PlotData.YMin) * Legend.Yfactor + Legend.Meta.AxisLoc(3))
-                Call AxisGeometry.d_APIPolySymbol(N, x1, y1, SPSym(k), Rose.ShowMeans)
+                Call AxisGeometry.DrawSymbol(N, x1, y1, SPSym(k), Rose.ShowMeans)
                 Call ChartAxisHelpers.d_APIlgline(N, x0, y0, x1, y1, SPSym(k).PN.Pen, Legend.Axis(0).Color)
 
             Next k
