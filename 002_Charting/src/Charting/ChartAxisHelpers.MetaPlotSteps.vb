@@ -22,18 +22,18 @@ Partial Module ChartAxisHelpers
     End Sub
 
     ''' <summary>
-    ''' A line from (X1, Y1) to (X2, Y2) on page handle in a group's pen: its style penStyle (0 solid,
-    ''' 1 dash, 2 dot, 3 dash-dot, 4 dash-dot-dot) and its OLE color.
+    ''' A line from (X1, Y1) to (X2, Y2) on page handle in a group's pen: pen number pen (GetPen) in
+    ''' the group's OLE color.
     ''' </summary>
-    Public Sub DrawGroupedLine(ByVal handle As Integer, ByVal X1 As Integer, ByVal Y1 As Integer, ByVal X2 As Integer, ByVal Y2 As Integer, ByVal penStyle As Integer, ByVal color As Integer)
+    Public Sub DrawGroupedLine(ByVal handle As Integer, ByVal X1 As Integer, ByVal Y1 As Integer, ByVal X2 As Integer, ByVal Y2 As Integer, ByVal pen As Integer, ByVal color As Integer)
         Dim g As Graphics = PlotCanvas(handle)
         If g Is Nothing Then Exit Sub
-        Using linePen As Pen = PagePen(penStyle, color)
+        Using linePen As Pen = NumberedPen(pen, color)
             g.DrawLine(linePen, X1, Y1, X2, Y2)
         End Using
     End Sub
 
-    ''' <summary>A pen of style penStyle (as DrawGroupedLine on a page reads it) in the OLE color, one unit wide.</summary>
+    ''' <summary>A pen of style penStyle (0 solid, 1 dash, 2 dot, 3 dash-dot, 4 dash-dot-dot) in the OLE color, one unit wide.</summary>
     Friend Function PagePen(ByVal penStyle As Integer, ByVal color As Integer) As Pen
         Dim result As New Pen(ColorTranslator.FromOle(color), 1)
         Select Case penStyle

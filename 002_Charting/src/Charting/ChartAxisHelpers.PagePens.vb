@@ -26,7 +26,7 @@ Partial Module ChartAxisHelpers
     End Sub
 
     ''' <summary>The pen numbered pen in the color (OLE) given; a plain one unit wide pen when there is no such number.</summary>
-    Private Function NumberedPen(ByVal pen As Integer, ByVal color As Integer) As Pen
+    Friend Function NumberedPen(ByVal pen As Integer, ByVal color As Integer) As Pen
         Dim entry As PagePenEntry
         If Not PagePens.TryGetValue(pen, entry) Then Return PagePen(0, color)
         Dim result As Pen = PagePen(entry.Style, color)
