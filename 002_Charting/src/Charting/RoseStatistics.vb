@@ -1604,7 +1604,7 @@ Partial Module RoseStatistics
             Next k
         End If
 
-        Call ChartAxisHelpers.RosePoint2Area(N, Legend)
+        Call ChartAxisHelpers.DrawFrame(N, Legend)
 
     End Sub
 

@@ -720,5 +720,29 @@ Module SpotProcessing
         End Select
     End Sub
 
+    ''' <summary>
+    ''' Readies a data file's record (LoadFileRecord) to be read spot by spot: Spot holds NumSpots
+    ''' spots (slot 0 unused), and a spot without a value (no X, or X(0) not a number) takes the
+    ''' missing mark -1.7E+308 in X(0).
+    ''' </summary>
+    Public Sub ProcessRecord(ByRef ma As MicroarrayFiles.MAFileType)
+        If ma.NumSpots < 0 Then ma.NumSpots = 0
+        If ma.Spot Is Nothing Then
+            ReDim ma.Spot(ma.NumSpots)
+        ElseIf ma.Spot.GetUpperBound(0) < ma.NumSpots Then
+            ReDim Preserve ma.Spot(ma.NumSpots)
+        End If
+        For j As Integer = 1 To ma.NumSpots
+            With ma.Spot(j)
+                If .X Is Nothing OrElse .X.Length = 0 Then
+                    ReDim .X(0)
+                    .X(0) = -1.7E+308
+                ElseIf Double.IsNaN(.X(0)) Then
+                    .X(0) = -1.7E+308
+                End If
+            End With
+        Next j
+    End Sub
+
 End Module
 End Namespace
