@@ -51,4 +51,11 @@ Public Class RoseStatisticsTests
         Assert.Equal(Math.Sqrt(2), avg(1), 9)
     End Sub
 
+    <Fact>
+    Public Sub VonMisesFitTailDropsTheEstimatedPair()
+        ' As kappa goes to 0 the estimated mean and kappa take out the first pair of weights:
+        ' 2 * 3 * exp(-8 pi^2 * 0.05) - 2 * 8 * exp(-18 pi^2 * 0.05) = 0.1158 - 0.0022 = 0.1136.
+        Assert.Equal(0.1136, MathHelper2.ProbK(0.05, 0.000001), 3)
+    End Sub
+
 End Class
