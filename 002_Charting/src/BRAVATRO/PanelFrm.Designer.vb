@@ -8236,7 +8236,7 @@ Partial Public NotInheritable Class PanelFrm
     Friend WithEvents LabelNC1 As RENLEVO1.LabelNC
     Friend WithEvents Panel_NotesBack As RENLEVO1.PanelCurvedNC
     Friend WithEvents PanelNC6 As RENLEVO1.PanelNC
-    Friend WithEvents RichTextBox_Notes As System.Windows.Forms.RichTextBox
+    Public WithEvents RichTextBox_Notes As System.Windows.Forms.RichTextBox
     Friend WithEvents PanelCurved_Info As RENLEVO1.PanelCurvedNC
     Friend WithEvents LabelNC4 As RENLEVO1.LabelNC
     Friend WithEvents PanelNC108 As RENLEVO1.PanelNC

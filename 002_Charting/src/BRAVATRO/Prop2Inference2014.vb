@@ -58,6 +58,7 @@ Partial Public NotInheritable Class Prop2Inference2014
         _cellRows = Records
         _panel = Frm
         _reportKind = ProcIdNum
+        ReDim _rulers(15)
         ConfigureCrossTab()
         BuildReport2()
     End Sub

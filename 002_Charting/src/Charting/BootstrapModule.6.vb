@@ -337,13 +337,13 @@ Partial Module BootstrapModule
 
         Dim frmTemp3 As RichTextBox
 
-        ' GrpText is late-bound and must expose a richtextbox1 property. The control is written
+        ' GrpText is late-bound and must expose a public RichTextBox_Notes (the panel's notes box). The control is written
         ' back after the status text is set.
-        frmTemp3 = GrpText.richtextbox1
+        frmTemp3 = GrpText.RichTextBox_Notes
 
 
         RichTextHelper.AppendNote(frmTemp3, ("Calculations, Please Wait"))
-        GrpText.richtextbox1 = frmTemp3
+        GrpText.RichTextBox_Notes = frmTemp3
 
         If SP.NumRows > 0 Then
 

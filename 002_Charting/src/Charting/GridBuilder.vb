@@ -322,6 +322,7 @@ Partial Friend NotInheritable Class GridBuilder
         'Find out how many non_basic columns there are and set up array which indicates their positions.
 
         ExtraRows = 0
+        _finalRatio = 1.0#
 
         ' Sized to _columnTotal so every flagged row fits. Positions are 1-based.
         ReDim InputOrder(_columnTotal)
@@ -339,6 +340,7 @@ Partial Friend NotInheritable Class GridBuilder
 
             ' The solver runs only when at least one row is flagged.
             InitializeSolver()
+            _finalRatio = _productAccumulator
             ComputeFinalResults()
 
             If Len(_errorMessage) > 0 Then Exit Sub
