@@ -3,7 +3,7 @@ Namespace Charting
     '''<summary>
     '''   Class for Box-Cox Values
     ''' </summary>
-    Friend NotInheritable Class BoxCoxAnalyzer
+    Partial Friend NotInheritable Class BoxCoxAnalyzer
 
 #Region "Class Level Arrays"
 
@@ -1240,7 +1240,9 @@ Step2:
         Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
             dataRecords = Records
             panel = Frm
+            ReDim BoxCoxVal(0)
             ComputeBoxCoxValues()
+            ComputeLambdaTable()
             GetBoxCoxTable()
         End Sub
     End Class
