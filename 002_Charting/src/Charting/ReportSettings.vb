@@ -386,8 +386,8 @@ Module ReportSettings
     Public NumProcs As Integer = ProcedureCount
     Public NumSymbolGroups As Integer
     Public NumSymbols As Integer
-    Public OutputCount As Integer
-    Public OutputForms() As BRAVATRO.OutputFrm
+    Public OutputCount As Integer = ReportPrinter.MaxOutputForms
+    Public OutputForms(ReportPrinter.MaxOutputForms) As BRAVATRO.OutputFrm
     Public OutputMode As Integer
     Public PageHeaders() As String
     Public PageLimit As Integer
