@@ -57,6 +57,8 @@ Partial Module FileHelpers
     ''' first number whose file does not exist yet, and the suffix (an extension or a tag).
     ''' </summary>
     Public Function MakeMetaFileName(ByVal baseName As String, ByVal suffix As String) As String
+        ' A base given with a leading folder separator ("\Chart") names a file in the temporary folder too.
+        baseName = If(baseName, "").TrimStart("\"c, "/"c)
         Dim number As Integer = 1
         Dim fileName As String
         Do
