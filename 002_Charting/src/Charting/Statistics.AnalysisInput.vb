@@ -1146,8 +1146,10 @@ Partial Module Statistics
     Public Structure MdlModelType
         Implements ICloneable
         Public Cat() As MLCatType
+        Public COV As MLCovType
         Public df() As MLDFType
         Public FormError As String
+        Public H As HypoTestType
         Public InModel As String
         Public Intercept As Integer
         Public MaxOrder As Integer
@@ -1285,6 +1287,7 @@ Partial Module Statistics
     ''' </summary>
     Public Structure LinTestType
         Implements ICloneable
+        Public Active As Integer
         Public C As ContrastType
         Public L As MatDataType
         Public Ls As LsType
@@ -1300,11 +1303,30 @@ Partial Module Statistics
     End Structure
 
     ''' <summary>
-    ''' The variables and the number of mean columns that one contrast hypothesis covers.
+    ''' The variables and the number of mean columns that one contrast hypothesis covers; for
+    ''' the means of a model also their levels, every combination of the levels (Mu, one row per
+    ''' combination) and which design columns each combination takes (DMat).
     ''' </summary>
     Public Structure HypoTestType
+        Public DMat(,) As Double
+        Public Levels() As Integer
+        Public Mu(,) As Integer
+        Public NumDfs As Integer
         Public NumMuCols As Integer
+        Public NumMuRows As Integer
         Public VarId() As Integer
+        Public Vars() As StatisticalTypes.FactorType
+    End Structure
+
+    ''' <summary>
+    ''' The covariates of a model and the combinations of their values at which means are taken:
+    ''' Value(combination, covariate).
+    ''' </summary>
+    Public Structure MLCovType
+        Public CovVarId() As Integer
+        Public NumCombos As Integer
+        Public NumCovVars As Integer
+        Public Value(,) As Double
     End Structure
 
     ''' <summary>
