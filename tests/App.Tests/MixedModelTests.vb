@@ -23,7 +23,12 @@ Public Class MixedModelTests
         file.Close()
         state.Model.NumXs = 2
         state.NumSubjects = 2
-        AnalysisRoutines.ComputeModelStatistic(state)
+        Try
+            AnalysisRoutines.ComputeModelStatistic(state)
+        Finally
+            ' A file left in the session folder would be taken for an old data file when the data window opens one.
+            IO.File.Delete(IO.Path.Combine(ReportSettings.SessionFolder, StringTable2.GetText(1037022) & StringTable2.GetText(533622)))
+        End Try
         Assert.Equal(0.5, state.Sigma2, 9)
     End Sub
 End Class
