@@ -133,7 +133,7 @@ Namespace Charting
                                 ' just stored. Cat is 1-based and slot 0 stays empty.
                                 ReDim Cat(NLvl(1))
                                 For L1 = 1 To NLvl(1)
-                                    Cat(L1) = State.GLM.Vars(XVar).MxM.Class_Item.Cat(L1)
+                                    Cat(L1) = State.GLM.Vars(XVar).MixedModelInput.Class_Item.Cat(L1)
                                 Next L1
                                 For DF = 1 To NumDF
                                     Lvl = State.GLM.Terms(i2).df(DF)
@@ -172,10 +172,10 @@ Namespace Charting
                                 ReDim Cat2(NLvl(2))
 
                                 For L1 = 1 To NLvl(1)
-                                    Cat1(L1) = State.GLM.Vars(XVar).MxM.Class_Item.Cat(L1)
+                                    Cat1(L1) = State.GLM.Vars(XVar).MixedModelInput.Class_Item.Cat(L1)
                                 Next L1
                                 For L2 = 1 To NLvl(2)
-                                    Cat2(L2) = State.GLM.Vars(VVar).MxM.Class_Item.Cat(L2)
+                                    Cat2(L2) = State.GLM.Vars(VVar).MixedModelInput.Class_Item.Cat(L2)
                                 Next L2
 
                                 For DF = 1 To NumDF
@@ -204,7 +204,7 @@ Namespace Charting
 
         Public Sub BuildGroupScatterPlot(ByRef sInput() As PlotData.VariableInfo, ByRef State As AnalysisTypes.AnalysisState, ByRef P As BRAVATRO.PanelFrm)
             Dim ScatterIn As ChartStructures.ScatterPlotInType
-            Dim MxMSData(0) As AnalysisTypes.MxM_SDataType
+            Dim MxMSData(0) As MixedModelTypes.MxM_SDataType
 
             If (State.ScatterPlots = 0) Then Exit Sub
 
@@ -299,7 +299,7 @@ Namespace Charting
             Dim ScatterIn As ChartStructures.ScatterPlotInType
             Dim Count As Integer
             Dim NLvl() As Integer
-            Dim MxMSData(0) As AnalysisTypes.MxM_SDataType
+            Dim MxMSData(0) As MixedModelTypes.MxM_SDataType
 
             If (State.ScatterPlots = 0) Then Exit Sub
 
@@ -333,7 +333,7 @@ Namespace Charting
             ReDim ScatterIn.SPL.Grp1Name(ScatterIn.SPL.NumGroups)
 
             For G = 1 To ScatterIn.SPL.NumGroups
-                ScatterIn.SPL.GroupName(G) = State.GLM.Vars(XVar).MxM.Class_Item.Cat(G)
+                ScatterIn.SPL.GroupName(G) = State.GLM.Vars(XVar).MixedModelInput.Class_Item.Cat(G)
                 ScatterIn.SPL.Grp1Name(G) = ScatterIn.SPL.GroupName(G)
             Next G
 
