@@ -237,11 +237,15 @@ Partial Module MixedModelTypes
     End Structure
 
     ''' <summary>
-    ''' The number of rows one subject contributes.
+    ''' The number of rows one subject contributes; for the plots of a repeated-measures analysis
+    ''' also its rows' X and time values and their row numbers (innerLoop), 1-based.
     ''' </summary>
     <Serializable()> _
     Public Structure MxM_SubjectType
         Public validRowsCount As Integer
+        Public X() As Double
+        Public TimeValues() As Double
+        Public innerLoop() As Integer
     End Structure
 
     ''' <summary>

@@ -1524,6 +1524,7 @@ Partial Module Statistics
         Public ClassLvl() As Integer
         Public ClassVarId() As Integer
         Public NumClassVars As Integer
+        Public NumContinuousVars As Integer
         Public NumLevels As Integer
 
         Public Function Clone() As Object Implements ICloneable.Clone
@@ -1556,6 +1557,7 @@ Partial Module Statistics
     Public Structure LsType
         Implements ICloneable
         Public Alpha As Double
+        Public Mean As Double
 
         Public Function Clone() As Object Implements ICloneable.Clone
             Dim copy As LsType = DirectCast(MemberwiseClone(), LsType)
