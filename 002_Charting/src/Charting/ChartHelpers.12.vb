@@ -11,7 +11,7 @@ Partial Module ChartHelpers
      ByRef inputText As String, _
      ByRef outputForm As Object)
         ' The note is written even when there are no rows, so no chart follows it.
-        RichTextHelper.AppendNote(outputForm.larw5h8he9n, settings.OutMsg)
+        RichTextHelper.AppendNote(outputForm.RichTextBox_Notes, settings.OutMsg)
 
         If settings.NumRows > 0 Then
             fileCount = fileCount + 1
@@ -53,7 +53,7 @@ Partial Module ChartHelpers
          ByRef fileNames() As String, _
          ByRef inputText As String, _
          ByRef outputForm As Object)
-        RichTextHelper.AppendNote(outputForm.larw5h8he9n, settings.OutMsg)
+        RichTextHelper.AppendNote(outputForm.RichTextBox_Notes, settings.OutMsg)
 
         If settings.NumRows > 0 Then
             fileCount = fileCount + 1
