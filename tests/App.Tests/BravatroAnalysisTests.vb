@@ -63,6 +63,7 @@ Public Class BravatroAnalysisTests
     Private Shared Function ReportText(run As Action(Of BRAVATRO.PanelFrm)) As String
         Dim frm As New BRAVATRO.OutputFrm(DpiScaler.SizeMode.Normal, 1)
         frm.StartOutputFrm()
+        Dim previous As BRAVATRO.OutputFrm = ReportSettings.EditorHost
         ReportSettings.EditorHost = frm
         ' The output window sets the lines per table (ReportPrinter.ConfigureOutputForm); 0 would
         ' never end a page.
@@ -73,7 +74,7 @@ Public Class BravatroAnalysisTests
             run(panel)
         End Using
         Dim text = frm.textControl1.Text
-        ReportSettings.EditorHost = Nothing
+        ReportSettings.EditorHost = previous
         frm.Dispose()
         Return text
     End Function

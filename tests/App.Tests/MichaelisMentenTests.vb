@@ -75,6 +75,7 @@ Public Class MichaelisMentenTests
         Dim mm = FittedExactRates()
         Dim frm As New BRAVATRO.OutputFrm(DpiScaler.SizeMode.Normal, 1)
         frm.StartOutputFrm()
+        Dim previous As BRAVATRO.OutputFrm = ReportSettings.EditorHost
         ReportSettings.EditorHost = frm
         Dim cf = CType(Member(mm, "CF").GetValue(mm), CurveFit.CFitType)
         cf.FmtB = "0.000"
@@ -89,6 +90,7 @@ Public Class MichaelisMentenTests
             mm.GetType().GetMethod("Report", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mm, args)
         Finally
             ReportSettings.ColumnLabels = labels
+            ReportSettings.EditorHost = previous
         End Try
         Dim text As String = frm.textControl1.Text
         ' The title block: the section title, then the model line of the group.

@@ -83,5 +83,10 @@ Partial Public NotInheritable Class GridForm
         FilterSubs(2)
     End Sub
 
+    ''' <summary>Window > Output shows the main output window.</summary>
+    Private Sub OnWindowOutputClick(ByVal sender As Object, ByVal e As EventArgs) Handles Menu_Window_Output.Click
+        ReportSettings.EditorHost.ShowOutputFrm()
+    End Sub
+
 End Class
 End Namespace

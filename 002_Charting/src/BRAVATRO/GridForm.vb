@@ -145,6 +145,10 @@ Partial Public NotInheritable Class GridForm
 
 		GrdFrmLoadedFlag = True
 
+		' The main output window the procedures write into (RunProcedure configures it); it starts empty.
+		ReportSettings.EditorHost = New OutputFrm(DpiScaler.SizeMode.Normal, 0)
+		ReportSettings.EditorHost.StartOutputFrm()
+
 		Tolerances.LoadChartDefaults()
 
 		Me.ResumeLayout()

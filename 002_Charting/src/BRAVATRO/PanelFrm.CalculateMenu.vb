@@ -15,5 +15,11 @@ Partial Public NotInheritable Class PanelFrm
         RunProcedure()
     End Sub
 
+    ' Window > Output (and the Output button) shows the main output window, on this program's own panels.
+    Private Sub OnWindowOutputClick(ByVal sender As Object, ByVal e As EventArgs) Handles Menu_Window_Output.Click
+        If ReportSettings.Mode <> 0 Then Exit Sub
+        ReportSettings.EditorHost.ShowOutputFrm()
+    End Sub
+
 End Class
 End Namespace
