@@ -3,11 +3,11 @@ Namespace Charting
 Module GlmLabels
 
     ''' <summary>
-    ''' The label of covariate combination ic of the model: a 12-character lead followed by each
+    ''' The label of covariate combination ic of the model: a 12-character lead (which the caller cuts off) and each
     ''' covariate's name and its value in that combination (State.GLM.COV.Value(ic, q)).
     ''' </summary>
     Public Function CovName(ByRef ic As Integer, ByRef State As AnalysisTypes.AnalysisState) As String
-        Dim S As String = "Covariates: "
+        Dim S As String = Space(12)
         Dim q As Integer
         With State.GLM.COV
             For q = 1 To .NumCovVars
