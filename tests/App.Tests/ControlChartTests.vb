@@ -3,8 +3,8 @@ Imports System.Linq
 Imports Charting
 
 ' The control-chart procedures' panel set-up (their parameters, messages and rulers) is in no
-' file, so the tests give a procedure its parameters and run its own computing step on data in
-' the data window.
+' file, so the tests give a procedure its parameters and run it from its entry (Run) on data in
+' the data window, with the output window borrowed for its report.
 Public Class ControlChartTests
     Private Shared Sub SetField(target As Object, name As String, value As Object)
         target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(target, value)
@@ -14,9 +14,27 @@ Public Class ControlChartTests
         Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
     End Function
 
-    Private Shared Sub RunStep(target As Object, name As String)
-        target.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, Nothing)
-    End Sub
+    ' Runs the procedure's entry with the fields set by setup and returns the report's text.
+    Private Shared Function RunEntry(target As Object, setup As Action(Of Object)) As String
+        Dim frm As New BRAVATRO.OutputFrm(DpiScaler.SizeMode.Normal, 1)
+        frm.StartOutputFrm()
+        Dim previous As BRAVATRO.OutputFrm = ReportSettings.EditorHost
+        ReportSettings.EditorHost = frm
+        ReportSettings.LayoutSettings.MaxCount = 100
+        ReportSettings.LayoutSettings.CurrentCount = 0
+        Dim records(203) As PlotData.VariableInfo
+        Try
+            Using panel As New BRAVATRO.PanelFrm()
+                setup(target)
+                SetField(target, "_rulers", New PlotData.RulerType(20) {})
+                CallByName(target, "Run", CallType.Method, 1, records, panel)
+            End Using
+            Return frm.textControl1.Text
+        Finally
+            ReportSettings.EditorHost = previous
+            frm.Dispose()
+        End Try
+    End Function
 
     ' Three subgroups of three, one a row in columns 40 to 42: (1, 2, 3), (2, 4, 6), (3, 3, 6).
     Private Shared Function SubgroupColumns() As ValueModule.ValueType()
@@ -36,49 +54,50 @@ Public Class ControlChartTests
     <Fact>
     Public Sub XbarLimitsAreTheGrandMeanPlusMinusA2TimesTheMeanRange()
         ' Means 2, 4, 4 and ranges 2, 4, 3: x-double-bar 10/3, R-bar 3; A2 = 1.023 for n = 3, so
-        ' the limits are 10/3 + 3.069 = 6.402 and 10/3 - 3.069 = 0.264.
+        ' the limits are 10/3 + 3.069 = 6.402 and 10/3 - 3.069 = 0.264. The report's R-chart
+        ' upper limit is D4 * R-bar = (1 + 3 * 0.8884 / 1.6926) * 3 = 7.7238.
         Dim chart As New ChartParameters()
         Dim p As New ChartDataModule.QCXbarParmsType
         p.InputType = 1 : p.NumVars = 3 : p.RowStop = 3 : p.PrimaryMult = 3
-        Using panel As New BRAVATRO.PanelFrm()
-            SetField(chart, "_chartParams", p)
-            SetField(chart, "_panel", panel)
-            SetField(chart, "_messages", Enumerable.Repeat("", 201).ToArray())
-            SetField(chart, "ValueEntries", SubgroupColumns())
-            SetField(chart, "ReplicationIndex", 3)
-            SetField(chart, "PivotIndex", 42)
-            SetField(chart, "DegreesOfFreedom", 1)
-            RunStep(chart, "BuildChartData")
-        End Using
+        Dim text = RunEntry(chart, Sub(c)
+                                       SetField(c, "_chartParams", p)
+                                       SetField(c, "_messages", Enumerable.Repeat("", 201).ToArray())
+                                       SetField(c, "ValueEntries", SubgroupColumns())
+                                       SetField(c, "ReplicationIndex", 3)
+                                       SetField(c, "PivotIndex", 42)
+                                       SetField(c, "DegreesOfFreedom", 1)
+                                       SetField(c, "MaximumRows", 1)
+                                   End Sub)
         p = CType(GetField(chart, "_chartParams"), ChartDataModule.QCXbarParmsType)
         Assert.Equal(10 / 3.0, p.XCenter(1), 9)
         Assert.Equal(10 / 3.0 + 1.023 * 3, p.xbarUp(1), 2)
         Assert.Equal(10 / 3.0 - 1.023 * 3, p.xbarLow(1), 2)
+        Assert.Contains("7.7237", text)
     End Sub
     <Fact>
     Public Sub CapabilityIndicesUseSigmaFromTheMeanRange()
         ' The same subgroups with specs 0 and 8: sigma = R-bar / d2 = 3 / 1.693 = 1.772, so
         ' Cp = 8 / (6 * 1.772) = 0.752 and Cpk = (10/3 - 0) / (3 * 1.772) = 0.627, the nearer spec.
+        ' The report's natural upper tolerance is 10/3 + 3 * 1.772 = 8.6507.
         Dim analyzer As New CapabilityAnalyzer()
         Dim p As New ChartDataModule.QCXbarParmsType
-        p.InputType = 1 : p.NumVars = 3 : p.RowStop = 3 : p.PrimaryMult = 3
+        p.InputType = 1 : p.NumVars = 3 : p.RowStop = 3 : p.PrimaryMult = 3 : p.showCap = 1
         p.LowerSpecFlag = -1 : p.LowerSpec = 0 : p.UpperSpecFlag = -1 : p.UpperSpec = 8
-        Using panel As New BRAVATRO.PanelFrm()
-            SetField(analyzer, "_chartParams", p)
-            SetField(analyzer, "_panelForm", panel)
-            SetField(analyzer, "_captions", Enumerable.Repeat("", 201).ToArray())
-            SetField(analyzer, "_valueItems", SubgroupColumns())
-            SetField(analyzer, "_labelIndex", 3)
-            SetField(analyzer, "_decimalPlaces", 42)
-            SetField(analyzer, "_levelCount", 1)
-            SetField(analyzer, "_alpha", 0.05)
-            ' The edges of the seven histogram bins, in sigmas from the mean.
-            SetField(analyzer, "_deviationArray", New Double() {0, 0, -2.5, -1.5, -0.5, 0.5, 1.5, 2.5})
-            RunStep(analyzer, "ComputeChartData")
-        End Using
+        Dim text = RunEntry(analyzer, Sub(a)
+                                          SetField(a, "_chartParams", p)
+                                          SetField(a, "_captions", Enumerable.Repeat("", 201).ToArray())
+                                          SetField(a, "_valueItems", SubgroupColumns())
+                                          SetField(a, "_labelIndex", 3)
+                                          SetField(a, "_decimalPlaces", 42)
+                                          SetField(a, "_levelCount", 1)
+                                          SetField(a, "_alpha", 0.05)
+                                          ' The edges of the seven histogram bins, in sigmas from the mean.
+                                          SetField(a, "_deviationArray", New Double() {0, 0, -2.5, -1.5, -0.5, 0.5, 1.5, 2.5})
+                                      End Sub)
         p = CType(GetField(analyzer, "_chartParams"), ChartDataModule.QCXbarParmsType)
         Dim sigma As Double = 3 / 1.693
         Assert.Equal(8 / (6 * sigma), p.CpValues(1), 2)
         Assert.Equal((10 / 3.0) / (3 * sigma), p.cpk(1), 2)
+        Assert.Contains("8.6506", text)
     End Sub
 End Class

@@ -364,7 +364,10 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
         FillReportHeader()
         ComputeChartData()
         RecalculateXbarAndRange()
-        ComputeLimits()
+        ' The trimming passes work on one segment (_segmentIndex) at a time.
+        For _segmentIndex = 1 To _segmentCount2
+            ComputeLimits()
+        Next
         BuildReport3()
         RenderCharts()
     End Sub
