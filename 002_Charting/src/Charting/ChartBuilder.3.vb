@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class ChartBuilder
 		' An empty or single-row span cannot yield limits, so the method stops with an error
 		' message.
 		If _chartParams.Last <= _chartParams.First Then
-			_captionText = messages(116) 'Insufficient data in range
+			_captionText = _captionTexts(116) 'Insufficient data in range
 			Exit Sub
 		End If
 
@@ -79,7 +79,7 @@ Partial Friend NotInheritable Class ChartBuilder
 		' order MathHelper.MinMax receives them.
 		_skewness = -LGHT
 		_kurtosis = LGHT
-		RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, messages(34))
+		RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _captionTexts(34))
 
 		If _chartParams.InputType = 0 Then
 			ReDim _rawValues(_chartParams.SubgroupSize)
@@ -479,7 +479,7 @@ Partial Friend NotInheritable Class ChartBuilder
 		AppHelpers.Tick()
 		' Stop when no subgroup had any value.
 		If _chartParams.MaxCount <= 0 Or _chartParams.obscount < 1 Then
-			_captionText = messages(117)
+			_captionText = _captionTexts(117)
 			Exit Sub
 		End If
 
@@ -516,7 +516,7 @@ Partial Friend NotInheritable Class ChartBuilder
 			' Points whose xbar is -LGHT are skipped and do not reset the previous value.
 			If _chartParams.MaxCount = 1 Then
 				_chartParams.RangeChart = 0
-				RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, messages(133))
+				RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _captionTexts(133))
 				_flagCount = 0
 				_gaugeValue = 0
 				_offsetY = -LGHT

@@ -362,7 +362,10 @@ Namespace Charting
         SetReportHeader()
         BuildChartData()
         UpdateXbarValues()
-        RunAnalysis()
+        ' The trimming passes work on one segment (Phase) at a time.
+        For Phase = 1 To EndColumn
+            RunAnalysis()
+        Next
         RenderReport()
         RenderCharts()
     End Sub
