@@ -76,19 +76,23 @@ Public Class ControlChartTests
     End Sub
     <Fact>
     Public Sub CapabilityIndicesUseSigmaFromTheMeanRange()
-        ' The same subgroups with specs 0 and 8: sigma = R-bar / d2 = 3 / 1.693 = 1.772, so
+        ' The same subgroups, given as one column of nine values taken three at a time (rows 1-3,
+        ' 4-6, 7-9), with specs 0 and 8: sigma = R-bar / d2 = 3 / 1.693 = 1.772, so
         ' Cp = 8 / (6 * 1.772) = 0.752 and Cpk = (10/3 - 0) / (3 * 1.772) = 0.627, the nearer spec.
         ' The report's natural upper tolerance is 10/3 + 3 * 1.772 = 8.6507.
+        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
+        Dim column() As Double = {1, 2, 3, 2, 4, 6, 3, 3, 6}
+        For r As Integer = 1 To 9
+            ExportHelpers.SetCellValueSafe(sheet, r, 45, column(r - 1))
+        Next
         Dim analyzer As New CapabilityAnalyzer()
         Dim p As New ChartDataModule.QCXbarParmsType
-        p.InputType = 1 : p.NumVars = 3 : p.RowStop = 3 : p.PrimaryMult = 3 : p.showCap = 1
+        p.InputType = 0 : p.RespVar = 45 : p.SubgroupType = 1 : p.SubgroupSize = 3 : p.RowStop = 9
+        p.PrimaryMult = 3 : p.showCap = 1
         p.LowerSpecFlag = -1 : p.LowerSpec = 0 : p.UpperSpecFlag = -1 : p.UpperSpec = 8
         Dim text = RunEntry(analyzer, Sub(a)
                                           SetField(a, "_chartParams", p)
                                           SetField(a, "_captions", Enumerable.Repeat("", 201).ToArray())
-                                          SetField(a, "_valueItems", SubgroupColumns())
-                                          SetField(a, "_labelIndex", 3)
-                                          SetField(a, "_decimalPlaces", 42)
                                           SetField(a, "_levelCount", 1)
                                           SetField(a, "_alpha", 0.05)
                                           ' The edges of the seven histogram bins, in sigmas from the mean.

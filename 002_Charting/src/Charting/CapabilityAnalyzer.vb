@@ -361,6 +361,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         _chartRecords = Records
         _panelForm = Frm
+        ' The counts of plots written, by kind (1 control charts, 2 histograms).
+        ReDim _codeArray(2)
         FillReportHeader()
         ComputeChartData()
         RecalculateXbarAndRange()

@@ -359,6 +359,8 @@ Namespace Charting
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         ItemRecords = Records
         _panel = Frm
+        ' The counts of plots written, by kind (1 control charts, 2 histograms).
+        ReDim SectionIndices(2)
         SetReportHeader()
         BuildChartData()
         UpdateXbarValues()

@@ -99,16 +99,20 @@ Namespace Charting
 
         ''' <summary>
         ''' True when row lies in a segment of the calculation rows or of the chart rows (set by
-        ''' ComputeRowRange): the rows between the segments of a row list are not read.
+        ''' ComputeRowRange): the rows between the segments of a row list are not read. Once the
+        ''' subgroup steps have kept the data-row spans in rFirstHold/RLastHold (and turned rFirst/RLast
+        ''' into subgroup numbers), the kept spans are the ones a data row is checked against.
         ''' </summary>
         Public Function RowInUse(ByVal row As Integer, ByRef p As QCXbarParmsType) As Boolean
             Return RowInSegments(row, p.CalcRows) OrElse RowInSegments(row, p.ChartRows)
         End Function
 
         Private Function RowInSegments(ByVal row As Integer, ByRef r As RowRangeExtType) As Boolean
-            If r.rFirst Is Nothing Then Return row >= r.First And row <= r.Last
+            Dim firsts() As Integer = If(r.rFirstHold, r.rFirst)
+            Dim lasts() As Integer = If(r.RLastHold, r.RLast)
+            If firsts Is Nothing Then Return row >= r.First And row <= r.Last
             For seg As Integer = 1 To r.NumSegments
-                If row >= r.rFirst(seg) And row <= r.RLast(seg) Then Return True
+                If row >= firsts(seg) And row <= lasts(seg) Then Return True
             Next
             Return False
         End Function
