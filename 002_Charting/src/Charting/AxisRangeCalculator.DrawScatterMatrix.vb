@@ -12,6 +12,8 @@ Partial Module AxisRangeCalculator
         Dim plot As ChartStructures.ScatterPlotType
 
         plotIn.SPL = settings
+        ' A plain scatter plot carries no curve-fit groups: each group's fitted count is then 0.
+        If settings.CG Is Nothing Then ReDim plotIn.SPL.CG(settings.NumGroups)
         plotIn.XYData = plotData
         plotIn.InString = inputText
         plot.PlotSubType = settings.PlotSubType
