@@ -572,7 +572,21 @@ After:
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         McA = Records
         PF = Frm
+        ' The columns ColV(1 to NumVBL) and the search limits (NumStepsLambda grid points from
+        ' BnStart to BnEnd, tolerance StepLambda, at most NumLambdas iterations, limits at K1
+        ' percent) are read by no file.
+        NumTotalRows = ExportHelpers.GetLastDataRow()
+        ReDim BoxCox(NumStepsLambda + 3)
         BCCompute()
+        BoxCoxTransformer.ComputeGeometricMean(Y1, Y2, BoxCox(0))
+        For I As Integer = 1 To NumStepsLambda
+            BoxCox(I) = CType(BoxCox(0).Clone, StatisticalTypes.BoxCoxType)
+            BoxCox(I).Lambda = BnStart + (I - 1) * (BnEnd - BnStart) / (NumStepsLambda - 1)
+            BCTransform(Y2, BoxCox(I))
+        Next I
+        BoxCox(NumStepsLambda + 1) = BXrawa(BoxCox(0), NumLambdas, StepLambda, BnStart, BnEnd, NumIdent)
+        BoxCox(NumStepsLambda + 2) = BXrawb(0, NumLambdas, StepLambda, K1, BoxCox(NumStepsLambda + 1))
+        BoxCox(NumStepsLambda + 3) = BXrawb(1, NumLambdas, StepLambda, K1, BoxCox(NumStepsLambda + 1))
         BCScatterPlot()
     End Sub
 End Class

@@ -678,7 +678,24 @@ Namespace Charting
         Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
             FieldTable = Records
             PF = Frm
-            DefineScatPlotFrm1()
+            ' The X variable XVariable(1), the Y variables PlotVariable(1 to NumYVars) and the search
+            ' limits (NumBoxCox grid points from MinLambda to MaxLambda, tolerance TolerL, at most
+            ' NumParts iterations, limits at AmtLimit percent) are read by no file.
+            For Q As Integer = 1 To NumYVars
+                ReDim BoxCox(NumBoxCox + 3)
+                OrderData(XData, YData, Q, BoxCox(0))
+                AdjustBoxCoxData(XData, YData, BoxCox(0))
+                For I As Integer = 1 To NumBoxCox
+                    BoxCox(I) = CType(BoxCox(0).Clone(), StatisticalTypes.BoxCoxType)
+                    BoxCox(I).Lambda = MinLambda + (I - 1) * (MaxLambda - MinLambda) / (NumBoxCox - 1)
+                    BoxCoxRegress(XData, YData, BoxCox(I))
+                Next I
+                Dim Tried As Integer
+                BoxCox(NumBoxCox + 1) = FindFinalMinBoxCox(BoxCox(0), NumParts, TolerL, MinLambda, MaxLambda, Tried)
+                BoxCox(NumBoxCox + 2) = FindLambdaLimit(0, NumParts, TolerL, AmtLimit, BoxCox(NumBoxCox + 1))
+                BoxCox(NumBoxCox + 3) = FindLambdaLimit(1, NumParts, TolerL, AmtLimit, BoxCox(NumBoxCox + 1))
+                DefineScatPlotFrm1()
+            Next Q
         End Sub
     End Class
 End Namespace

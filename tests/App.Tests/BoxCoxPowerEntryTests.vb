@@ -1,0 +1,65 @@
+Imports System.Reflection
+Imports Charting
+
+' Procedures run from the entry PanelFrm.RunProcedure calls (Run(ProcIdNum, Records, panel)):
+' the Box-Cox λ of a regression (302) and the one-proportion sample size (375).
+<Collection("Chart defaults")>
+Public Class BoxCoxPowerEntryTests
+    Private Shared Sub SetField(target As Object, name As String, value As Object)
+        target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(target, value)
+    End Sub
+
+    Private Shared Function GetField(target As Object, name As String) As Object
+        Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
+    End Function
+
+    Private Shared Function Create(name As String) As Object
+        Return Activator.CreateInstance(GetType(ReportSettings).Assembly.GetType(name), True)
+    End Function
+
+    Private Shared Function Records() As PlotData.VariableInfo()
+        Dim r(70) As PlotData.VariableInfo
+        For i As Integer = 0 To 70
+            r(i).Values = New Object() {0}
+        Next
+        Return r
+    End Function
+
+    <Fact>
+    Public Sub BoxCoxLambdaOfARegressionOnTheLogLineIsZero()
+        ' Y = 2^X at X = -2, -1, 1, 2: Y 1/4, 1/2, 2, 4, geometric mean 1. At λ = 0 the scaled
+        ' values are ln Y = X ln 2, a straight line in X: residual SS 0, the smallest. At λ = 1 the
+        ' values are Y - 1: Sxx = 10, Sxy = -0.5 - 0.5 + 2 + 8 = 9, Syy = 20.3125 - 4 * 1.6875^2 =
+        ' 8.921875, SSE = 8.921875 - 9^2 / 10 = 0.821875, SD = Sqrt(0.821875 / 2) = 0.641044.
+        ChartMetafileTests.LoadChartDefaults()
+        Dim bc = Create("Charting.BoxCoxCalculator")
+        SetField(bc, "NumYVars", 1) : SetField(bc, "XVariable", New Integer() {0, 60}) : SetField(bc, "PlotVariable", New Integer() {0, 61})
+        SetField(bc, "NumBoxCox", 21) : SetField(bc, "MinLambda", -2.0) : SetField(bc, "MaxLambda", 2.0)
+        SetField(bc, "TolerL", 0.0001) : SetField(bc, "NumParts", 60) : SetField(bc, "AmtLimit", 95.0)
+        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
+        Dim xs() As Double = {-2, -1, 1, 2}
+        Try
+            For r As Integer = 1 To 4
+                ExportHelpers.SetCellValueSafe(sheet, r, 60, xs(r - 1))
+                ExportHelpers.SetCellValueSafe(sheet, r, 61, 2 ^ xs(r - 1))
+            Next
+            Using panel As New BRAVATRO.PanelFrm()
+                bc.GetType().GetMethod("Run").Invoke(bc, New Object() {302, Records(), panel})
+            End Using
+        Finally
+            For r As Integer = 1 To 4
+                ExportHelpers.SetCellValueSafe(sheet, r, 60, "")
+                ExportHelpers.SetCellValueSafe(sheet, r, 61, "")
+            Next
+        End Try
+        Dim table = CType(GetField(bc, "BoxCox"), StatisticalTypes.BoxCoxType())
+        Assert.Equal(24, table.Length - 1)
+        Assert.Equal(4, table(0).N)
+        Assert.Equal(1.0, table(0).GeoMean, 9)
+        ' Grid point 11 is λ = 0, 16 is λ = 1.
+        Assert.Equal(0.0, table(11).SS, 9)
+        Assert.Equal(0.821875, table(16).SS, 6)
+        Assert.Equal(0.641044, table(16).SD, 6)
+        Assert.Equal(0.0, table(22).Lambda, 2)
+    End Sub
+End Class
