@@ -62,4 +62,38 @@ Public Class BoxCoxPowerEntryTests
         Assert.Equal(0.641044, table(16).SD, 6)
         Assert.Equal(0.0, table(22).Lambda, 2)
     End Sub
+
+    <Fact>
+    Public Sub SampleSizeOfOneProportionReachingNinetyPercentPower()
+        ' H0 P0 = 0.5 against P1 = 0.7, one-sided alpha 0.05, beta 0.1 (power 0.9), normal
+        ' approximation: power(n) = 1 - Phi((Sqrt(n) (0.5 - 0.7) + 1.644854 * 0.5) / Sqrt(0.21)).
+        ' n = 49: Phi((-1.4 + 0.822427) / 0.458258) = Phi(-1.26037) = 0.10377, power 0.89623;
+        ' n = 50: Phi(-1.29138) = 0.09829, power 0.901715. The smallest N is 50.
+        Dim ps = Create("Charting.PowerSolver")
+        Dim values(5, 1) As Double
+        values(1, 1) = 0.5 : values(2, 1) = 0.7 : values(3, 1) = 10 : values(4, 1) = 0.05 : values(5, 1) = 0.1
+        SetField(ps, "passValues", values)
+        Dim accept As New PassTypes.PassProp1Type
+        accept.AltHypo2 = BRAVATRO.EnumsFromPASS._AltHypo2.OneSided
+        accept.CalcApproxPower = 1
+        accept.MaxNExactPower = 1000
+        SetField(ps, "acceptInput", accept)
+        Dim frm As New BRAVATRO.OutputFrm(DpiScaler.SizeMode.Normal, 1)
+        frm.StartOutputFrm()
+        Dim previous As BRAVATRO.OutputFrm = ReportSettings.EditorHost
+        ReportSettings.EditorHost = frm
+        ReportSettings.LayoutSettings.MaxCount = 100
+        Try
+            Using panel As New BRAVATRO.PanelFrm()
+                ps.GetType().GetMethod("Run").Invoke(ps, New Object() {375, Records(), panel})
+            End Using
+        Finally
+            ReportSettings.EditorHost = previous
+            frm.Dispose()
+        End Try
+        Dim result = CType(GetField(ps, "results"), PassTypes.PASSProp1aType())(1)
+        Assert.Equal(0.7, result.P1, 12)
+        Assert.Equal(50.0, result.N)
+        Assert.Equal(0.901715, result.PowerTrial, 6)
+    End Sub
 End Class

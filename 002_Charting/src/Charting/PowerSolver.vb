@@ -461,13 +461,37 @@ Friend NotInheritable Class PowerSolver
 
     ''' <summary>
     ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
-    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold.
-    ''' The steps that build this procedure's input for the parts below are not in the files, so
-    ''' after taking its inputs it starts nothing, like an id with no case.
+    ''' the panel, sets the test direction, solves each scenario column and writes the notes. The
+    ''' scenario columns passValues(1 to 5, col) (P0, the entered P1, N, alpha, beta, as
+    ''' MakeSolution reads them) and the settings acceptInput are read by no file.
     ''' </summary>
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         dataRecords = Records
         panel = Frm
+        colCount = passValues.GetUpperBound(1)
+        Dim p0Values(colCount) As Double, parmValues(colCount) As Double
+        For colLoop = 1 To colCount
+            p0Values(colLoop) = passValues(1, colLoop)
+            parmValues(colLoop) = passValues(2, colLoop)
+        Next
+        SetAltHypoDirection(New Integer() {0, colCount, colCount}, parmValues, p0Values, acceptInput)
+        ReDim results(colCount)
+        For colLoop = 1 To colCount
+            ReDim Metrics.T(Metrics.NumTests)
+            MakeSolution(colLoop, passValues, Metrics, acceptInput)
+            ' SolveFor 1 searches the proportion on the side Search gives (as
+            ' PowerCalculator2.InitializeSolveFor reads it), 2 is alpha, for which no search is in
+            ' the files; the others search N.
+            Select Case acceptInput.SolveFor
+                Case 1
+                    SolveForP1(Metrics, acceptInput, panel)
+                Case 2
+                Case Else
+                    SolveForN(Metrics, acceptInput, panel)
+            End Select
+            results(colLoop) = Metrics
+        Next
+        WriteResultsNotes(0, acceptInput, reportWriter)
     End Sub
 End Class
 End Namespace
