@@ -579,14 +579,17 @@ After:
         ReDim BoxCox(NumStepsLambda + 3)
         BCCompute()
         BoxCoxTransformer.ComputeGeometricMean(Y1, Y2, BoxCox(0))
-        For I As Integer = 1 To NumStepsLambda
-            BoxCox(I) = CType(BoxCox(0).Clone, StatisticalTypes.BoxCoxType)
-            BoxCox(I).Lambda = BnStart + (I - 1) * (BnEnd - BnStart) / (NumStepsLambda - 1)
-            BCTransform(Y2, BoxCox(I))
-        Next I
-        BoxCox(NumStepsLambda + 1) = BXrawa(BoxCox(0), NumLambdas, StepLambda, BnStart, BnEnd, NumIdent)
-        BoxCox(NumStepsLambda + 2) = BXrawb(0, NumLambdas, StepLambda, K1, BoxCox(NumStepsLambda + 1))
-        BoxCox(NumStepsLambda + 3) = BXrawb(1, NumLambdas, StepLambda, K1, BoxCox(NumStepsLambda + 1))
+        ' The search needs 4 values, as BCScatterPlot does.
+        If Mean1.N >= 4 Then
+            For I As Integer = 1 To NumStepsLambda
+                BoxCox(I) = CType(BoxCox(0).Clone, StatisticalTypes.BoxCoxType)
+                BoxCox(I).Lambda = BnStart + (I - 1) * (BnEnd - BnStart) / (NumStepsLambda - 1)
+                BCTransform(Y2, BoxCox(I))
+            Next I
+            BoxCox(NumStepsLambda + 1) = BXrawa(BoxCox(0), NumLambdas, StepLambda, BnStart, BnEnd, NumIdent)
+            BoxCox(NumStepsLambda + 2) = BXrawb(0, NumLambdas, StepLambda, K1, BoxCox(NumStepsLambda + 1))
+            BoxCox(NumStepsLambda + 3) = BXrawb(1, NumLambdas, StepLambda, K1, BoxCox(NumStepsLambda + 1))
+        End If
         BCScatterPlot()
     End Sub
 End Class

@@ -685,15 +685,18 @@ Namespace Charting
                 ReDim BoxCox(NumBoxCox + 3)
                 OrderData(XData, YData, Q, BoxCox(0))
                 AdjustBoxCoxData(XData, YData, BoxCox(0))
-                For I As Integer = 1 To NumBoxCox
-                    BoxCox(I) = CType(BoxCox(0).Clone(), StatisticalTypes.BoxCoxType)
-                    BoxCox(I).Lambda = MinLambda + (I - 1) * (MaxLambda - MinLambda) / (NumBoxCox - 1)
-                    BoxCoxRegress(XData, YData, BoxCox(I))
-                Next I
-                Dim Tried As Integer
-                BoxCox(NumBoxCox + 1) = FindFinalMinBoxCox(BoxCox(0), NumParts, TolerL, MinLambda, MaxLambda, Tried)
-                BoxCox(NumBoxCox + 2) = FindLambdaLimit(0, NumParts, TolerL, AmtLimit, BoxCox(NumBoxCox + 1))
-                BoxCox(NumBoxCox + 3) = FindLambdaLimit(1, NumParts, TolerL, AmtLimit, BoxCox(NumBoxCox + 1))
+                ' The search needs 4 values, as DefineScatPlotFrm1 does.
+                If BoxCox(0).N >= 4 Then
+                    For I As Integer = 1 To NumBoxCox
+                        BoxCox(I) = CType(BoxCox(0).Clone(), StatisticalTypes.BoxCoxType)
+                        BoxCox(I).Lambda = MinLambda + (I - 1) * (MaxLambda - MinLambda) / (NumBoxCox - 1)
+                        BoxCoxRegress(XData, YData, BoxCox(I))
+                    Next I
+                    Dim Tried As Integer
+                    BoxCox(NumBoxCox + 1) = FindFinalMinBoxCox(BoxCox(0), NumParts, TolerL, MinLambda, MaxLambda, Tried)
+                    BoxCox(NumBoxCox + 2) = FindLambdaLimit(0, NumParts, TolerL, AmtLimit, BoxCox(NumBoxCox + 1))
+                    BoxCox(NumBoxCox + 3) = FindLambdaLimit(1, NumParts, TolerL, AmtLimit, BoxCox(NumBoxCox + 1))
+                End If
                 DefineScatPlotFrm1()
             Next Q
         End Sub

@@ -468,6 +468,8 @@ Friend NotInheritable Class PowerSolver
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         dataRecords = Records
         panel = Frm
+        ' With no scenario column there is nothing to solve.
+        If passValues Is Nothing Then Exit Sub
         colCount = passValues.GetUpperBound(1)
         Dim p0Values(colCount) As Double, parmValues(colCount) As Double
         For colLoop = 1 To colCount
