@@ -3,7 +3,7 @@ Imports System.Linq
 Imports Charting
 
 ' The panel set-up of these two procedures (their messages and inputs) is in no file, so the
-' tests give a procedure its inputs and run its own steps.
+' tests set those inputs and run the procedure's entry or its own steps.
 Public Class CombinatorialBoxPlot2Tests
     Private Shared Sub SetField(target As Object, name As String, value As Object)
         target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(target, value)
@@ -19,33 +19,66 @@ Public Class CombinatorialBoxPlot2Tests
 
     <Fact>
     Public Sub IndependenceFitOfATwoByTwoTableGivesThePearsonChiSquare()
-        ' Counts 10, 20 / 30, 40 (N 100, row totals 30 and 70, column totals 40 and 60) under the
-        ' model A^B: expected 12, 18, 28, 42, so X^2 = 4/12 + 4/18 + 4/28 + 4/42 = 0.7937.
-        Dim a As New CombinatorialAnalyzer()
-        Dim margins(2, 2) As Integer
-        margins(1, 1) = 1 : margins(1, 2) = 2
-        SetField(a, "InputSize", 2)
-        SetField(a, "_levels", New Integer() {0, 2, 2})
-        SetField(a, "_lowIndex", 4)
-        SetField(a, "_highIndex", 4)
-        SetField(a, "_bottomIndex", 10)
-        SetField(a, "_drift", 0.0001)
-        SetField(a, "MaxWordLength", 2)
-        SetField(a, "_matrixIndex", margins)
-        SetField(a, "_innerIndex", 10)
-        SetField(a, "_cellValues", New Double() {0, 10, 20, 30, 40})
-        SetField(a, "_baseValues2", New Double() {0, 1, 1, 1, 1})
-        SetField(a, "_indexValues", New Double(10) {})
-        SetField(a, "_loadFactors", New Double(4) {})
-        SetField(a, "_curvatures", New Double(10) {})
-        SetField(a, "_bandSizes", New Integer(2) {})
-        SetField(a, "_selectorOrder", New Integer(2) {})
-        SetField(a, "_combinationSizes", New Integer(2) {})
-        RunStep(a, "RunAnalysis2")
-        RunStep(a, "ComputeDivergence")
-        Assert.Equal(0, CInt(GetField(a, "_pivotIndex")))
-        Assert.Equal(New Double() {0, 12, 18, 28, 42}, CType(GetField(a, "_baseValues2"), Double()).Select(Function(v) Math.Round(v, 6)).ToArray())
-        Assert.Equal(4 / 12.0 + 4 / 18.0 + 4 / 28.0 + 4 / 42.0, CDbl(GetField(a, "_loadRatio")), 6)
+        ' Through the entry: rows of columns 83 and 84 (the two factors, date levels) with their
+        ' counts in column 85, 10, 20 / 30, 40 (N 100, row totals 30 and 70, column totals 40 and
+        ' 60), under the model A^B: expected 12, 18, 28, 42, so X^2 = 4/12 + 4/18 + 4/28 + 4/42 =
+        ' 0.7937 on (2 - 1) * (2 - 1) = 1 degree of freedom; the same X^2 is the order-1 row of the
+        ' table of k-factor models.
+        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
+        Dim a() As String = {"2020-01-01", "2020-01-01", "2020-01-02", "2020-01-02"}
+        Dim b() As String = {"2021-05-01", "2021-05-02", "2021-05-01", "2021-05-02"}
+        Dim n() As Double = {10, 20, 30, 40}
+        For r As Integer = 1 To 4
+            ExportHelpers.SetCellValueSafe(sheet, r, 83, a(r - 1))
+            ExportHelpers.SetCellValueSafe(sheet, r, 84, b(r - 1))
+            ExportHelpers.SetCellValueSafe(sheet, r, 85, n(r - 1))
+        Next
+        Dim factors(2) As StatisticalTypes.FactorType
+        Dim items(3) As ValueModule.ValueType
+        For i As Integer = 1 To 3
+            items(i).VarNo = 82 + i
+            If i = 3 Then Exit For
+            items(i).InternalType = BRAVATRO.Enums._InternalType.Text
+            factors(i).Var = items(i) : factors(i).Var.DataType = ValueModule.DataKind.Date2
+        Next
+        Dim c As New CombinatorialAnalyzer()
+        ' The panel's settings (no file reads them): the factors, the count column, the model,
+        ' the fitting limits and the message texts.
+        SetField(c, "InputSize", 2) : SetField(c, "_factors", factors)
+        SetField(c, "_valueItems", items) : SetField(c, "_designSize", 3)
+        SetField(c, "_stepIndex", 85) : SetField(c, "_caseCount", 4)
+        SetField(c, "Combined", "A^B") : SetField(c, "_bottomIndex", 10) : SetField(c, "_drift", 0.0001)
+        SetField(c, "_messages", Enumerable.Range(0, 81).Select(Function(i) "M" & i).ToArray())
+        SetField(c, "_rulers", New PlotData.RulerType(6) {})
+        Dim document As New PlotData.HeType
+        document.PageTitle.Title = "Log-linear models" : document.FirstTopTitle = 1
+        SetField(c, "_document", document)
+        Dim frm As New BRAVATRO.OutputFrm(DpiScaler.SizeMode.Normal, 1)
+        frm.StartOutputFrm()
+        Dim previous As BRAVATRO.OutputFrm = ReportSettings.EditorHost
+        ReportSettings.EditorHost = frm
+        ReportSettings.LayoutSettings.MaxCount = 100
+        ReportSettings.LayoutSettings.CurrentCount = 0
+        Try
+            Using panel As New BRAVATRO.PanelFrm()
+                c.Run(3, Nothing, panel)
+            End Using
+        Finally
+            ReportSettings.EditorHost = previous
+            frm.Dispose()
+            For r As Integer = 1 To 4
+                For col As Integer = 83 To 85
+                    ExportHelpers.SetCellValueSafe(sheet, r, col, "")
+                Next
+            Next
+        End Try
+        ' The last step, the fits of single terms (BuildLayout2), joins terms with hidden string
+        ' 37146 and stops at that message; the figures come from the steps before it.
+        Assert.Equal(4, CInt(GetField(c, "_sigmaCount")))
+        Dim x2 = 4 / 12.0 + 4 / 18.0 + 4 / 28.0 + 4 / 42.0
+        Assert.Equal(x2, CType(GetField(c, "Scores"), Double())(1), 6)
+        Assert.Equal(1, CType(GetField(c, "Counts"), Integer())(1))
+        Assert.Equal(x2, CType(GetField(c, "_secondaryValues"), Double())(2), 6)
     End Sub
 
     <Fact>

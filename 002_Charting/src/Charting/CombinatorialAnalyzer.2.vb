@@ -2,13 +2,15 @@ Namespace Charting
 Partial Friend NotInheritable Class CombinatorialAnalyzer
     Private Sub BuildLayout()
 
-        If StartWord = "A" & _messages(52) Then 'model 1
+        ' BuildTables and BuildLayout2 name the model of all k-factor terms by the digit k
+        ' (Chr(k + 48)) followed by _messages(52).
+        If StartWord = "1" & _messages(52) Then 'model 1
             If InputSize < 1 Then _errorMessage = _messages(56) : Exit Sub
             StartWord = ""
             For Column = 1 To InputSize
                 StartWord = StartWord & Chr(Column + 64) & "^"
             Next Column
-        ElseIf StartWord = "b" & _messages(52) Then 'model2
+        ElseIf StartWord = "2" & _messages(52) Then 'model2
             If InputSize < 2 Then _errorMessage = _messages(57) : Exit Sub
             StartWord = ""
             For Column = 1 To InputSize - 1
@@ -17,7 +19,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
                     StartWord = StartWord & Chr(Column + 64) & Chr(_rowIndex2 + 64) & "^"
                 Next _rowIndex2
             Next Column
-        ElseIf StartWord = "c" & _messages(52) Then 'model 3
+        ElseIf StartWord = "3" & _messages(52) Then 'model 3
             If InputSize < 3 Then _errorMessage = _messages(58) : Exit Sub
             StartWord = ""
             For Column = 1 To InputSize - 2
@@ -27,7 +29,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
                     Next _caseIndex
                 Next _rowIndex2
             Next Column
-        ElseIf StartWord = "d" & _messages(52) Then 'model 4
+        ElseIf StartWord = "4" & _messages(52) Then 'model 4
             StartWord = ""
             If InputSize < 4 Then _errorMessage = _messages(59) : Exit Sub
             For Column = 1 To InputSize - 3

@@ -247,6 +247,8 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
         BuildLevelTable()
 
         PendingCount = PendingCount + 1
+        ' One more fitted model in the summary (WriteSummaryReport lists 1 to PendingCount).
+        ReDim Preserve Scores(PendingCount), Weights(PendingCount), Labels(PendingCount), Counts(PendingCount)
         UpdateNotesPanel()
         If Len(_errorMessage) > 0 Then Return
 
@@ -335,13 +337,21 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         _sectionEntries = Records
         _panel = Frm
+        ' Each step reports failure only through _errorMessage, so the run stops at the first
+        ' step that leaves one. RunAnalysis estimates the effects from the last fit, so it follows
+        ' the fits by order while Combined holds the highest order (for up to four factors the
+        ' saturated model, whose fitted counts are the observed ones), before the term fits change
+        ' it. WriteItemRow writes one row of a step-wise search that no file holds: not a step here.
         PrepareData()
+        If Len(_errorMessage) > 0 Then Return
         AdvanceDesign()
+        If Len(_errorMessage) > 0 Then Return
         BuildTables()
-        BuildLayout2()
+        If Len(_errorMessage) > 0 Then Return
         RunAnalysis()
+        If Len(_errorMessage) > 0 Then Return
         WriteReport()
-        WriteItemRow()
+        BuildLayout2()
     End Sub
 End Class
 End Namespace
