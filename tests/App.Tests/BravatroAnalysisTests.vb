@@ -119,19 +119,24 @@ Public Class BravatroAnalysisTests
 
     <Fact>
     Public Sub QuadraticProgramReportGivesEachConstraintItsValue()
-        ' Solution (gPlt row) x = 3, y = 4; constraint x + 2y with right side 12 reaches 11.
+        ' Solution (gPlt row) x = 3, y = 4; constraint x + 2y with right side 12 reaches 11. With
+        ' G as below and linear terms -1, -2 (gSample row) the objective the solve leaves in DSum
+        ' is 0.5 * (9 + 2 * 0.5 * 12 + 3 * 16) - 3 - 8 = 34.5 - 11 = 23.5.
         Dim qp As New BRAVATRO.QPcode()
         Dim constraint = Record(0, 1, 2)
         constraint.gStdUS = 1 : constraint.gResid = 12 : constraint.Lb = "c1"
-        SetField(qp, "QPCrx", New Context.DataRecord2() {Nothing, constraint, Record(0, 3, 4)})
+        SetField(qp, "QPCrx", New Context.DataRecord2() {Nothing, constraint, Record(0, 3, 4), Record(0, -1, -2)})
         SetField(qp, "Savg", 1) : SetField(qp, "NC", 2) : SetField(qp, "gPlt", 2) : SetField(qp, "MatDim", 2)
+        SetField(qp, "gSample", 3) : SetField(qp, "DSum", 23.5)
         SetField(qp, "GMatrix", New Double(,) {{0, 0, 0}, {0, 1, 0.5}, {0, 0.5, 3}})
         SetField(qp, "VarLb", New String() {"", "x", "y"})
-        SetField(qp, "NumFormats", New String() {"", "0", "0"})
+        SetField(qp, "NumFormats", New String() {"", "0", "0.0"})
         SetField(qp, "RulerStops", New PlotData.RulerType(4) {})
         SetField(qp, "Section2", Report("Quadratic program"))
         Dim text = ReportText(Sub(panel) qp.Run(363, Cells(10), panel))
-        Assert.Contains(vbTab & "12" & vbTab & "11", text)
+        Assert.Contains(vbTab & "12" & vbTab & "11.0", text)
+        Assert.Contains("y" & vbTab & "-2" & vbTab & "4.0", text)
+        Assert.Contains(vbTab & vbTab & "23.5", text)
     End Sub
 
     ' The series 1, 2, 3, 4, 5 about its mean 3: c0 = 10 / 5 = 2, c1 = 4 / 5, c2 = -1 / 5, so

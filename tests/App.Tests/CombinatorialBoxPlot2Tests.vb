@@ -47,6 +47,9 @@ Public Class CombinatorialBoxPlot2Tests
         SetField(c, "InputSize", 2) : SetField(c, "_factors", factors)
         SetField(c, "_valueItems", items) : SetField(c, "_designSize", 3)
         SetField(c, "_stepIndex", 85) : SetField(c, "_caseCount", 4)
+        For Each flag In {"_mainFlag", "_stepFlag", "_checkFlag", "_extraFlag"}
+            SetField(c, flag, 1)
+        Next
         SetField(c, "Combined", "A^B") : SetField(c, "_bottomIndex", 10) : SetField(c, "_drift", 0.0001)
         SetField(c, "_messages", Enumerable.Range(0, 81).Select(Function(i) "M" & i).ToArray())
         SetField(c, "_rulers", New PlotData.RulerType(6) {})

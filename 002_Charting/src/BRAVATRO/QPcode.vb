@@ -515,6 +515,9 @@ Public NotInheritable Class QPcode
     Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         FieldTable = Records
         MainPanel = Frm
+        ' DSum is the objective total MeanStdDev2 prints; MeanStd_Var clears it after, as LP11_2
+        ' clears Temp and PrintConstraints SumTotal after the variable table that printed them.
+        MeanStdDev2(DSum)
         MeanStd_Var()
         cMatTrx1()
         cMatTrx3()

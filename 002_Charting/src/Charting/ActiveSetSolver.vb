@@ -316,18 +316,25 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         Entries = Records
         Panel = Frm
-        CheckTrailingSentinels()
-        CollectValidValues()
+        ' The steps run in the order their values need: the model and the data (LoadVariables),
+        ' the start values held within their bounds, the fit, the covariance matrix, the report,
+        ' the predicted values and bands, then the plots. A stage that fails says so only
+        ' through Message, so the run stops there; without a model or with fewer than two rows
+        ' the value arrays stay unsized. CheckTrailingSentinels is a check of the evaluation
+        ' stack, not a step.
         LoadVariables()
-        BuildLabelRows()
-        BuildPlotParameters()
+        If Message <> "" Or RawValues Is Nothing Then Exit Sub
         UpdateBounds()
         Solve()
-        ApplyBands()
+        If Message <> "" Then Exit Sub
         BuildSystemMatrix()
-        RunIterations()
+        BuildLabelRows()
         WriteSummaryPage()
         WriteMatrixTable()
+        RunIterations()
+        ApplyBands()
+        BuildPlotParameters()
+        CollectValidValues()
     End Sub
 End Class
 End Namespace
