@@ -23,7 +23,8 @@ Public Class CombinatorialBoxPlot2Tests
         ' counts in column 85, 10, 20 / 30, 40 (N 100, row totals 30 and 70, column totals 40 and
         ' 60), under the model A^B: expected 12, 18, 28, 42, so X^2 = 4/12 + 4/18 + 4/28 + 4/42 =
         ' 0.7937 on (2 - 1) * (2 - 1) = 1 degree of freedom; the same X^2 is the order-1 row of the
-        ' table of k-factor models.
+        ' table of k-factor models. The levels are dates: text and number levels are sorted through
+        ' a Strings function named by hidden string 291663.
         Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
         Dim a() As String = {"2020-01-01", "2020-01-01", "2020-01-02", "2020-01-02"}
         Dim b() As String = {"2021-05-01", "2021-05-02", "2021-05-01", "2021-05-02"}
