@@ -1,43 +1,71 @@
 Imports System.Reflection
+Imports Charting
 
-' The count regression (GeoRegCode, id 384): its negative binomial Newton fit. With the intercept
-' only and a log link the fitted mean is the sample mean whatever the dispersion: counts 1, 2, 3,
-' 6 give mean 3, so the intercept is Log(3).
+' The count regression (GeoRegCode, id 384) from its entry: a negative binomial fit (log link) of
+' the count Y on a 0/1 variable X with an intercept. With one indicator the fitted means are the
+' two groups' means whatever the dispersion (the score equations, sums of x (y - mu) / (1 + a mu),
+' hold group by group): X = 0 gives counts 0, 4 (mean 2) and X = 1 gives 1, 11 (mean 6), so the
+' intercept is Log(2) and the slope Log(6 / 2) = Log(3).
 Public Class CountRegressionFitTests
-    Private Const Hidden As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
-
-    ' The records are structures: Visual Basic copies a boxed structure held as Object, so they are
-    ' held as ValueType and the changed box is handed back.
-    Private Shared Function SetField(target As ValueType, name As String, value As Object) As ValueType
-        target.GetType().GetField(name, Hidden).SetValue(target, value)
-        Return target
-    End Function
+    Private Const Hidden As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
 
     <Fact>
-    Public Sub InterceptOnlyFitGivesTheLogOfTheMeanCount()
+    Public Sub GroupIndicatorSlopeIsTheLogOfTheMeanRatio()
+        Dim geo As New BRAVATRO.GeoRegCode()
         Dim t = GetType(BRAVATRO.GeoRegCode)
-        Dim summary As ValueType = Activator.CreateInstance(t.GetNestedType("GeoRegSumType", BindingFlags.NonPublic))
-        summary = SetField(summary, "MaxIterations", 200.0)
-        summary = SetField(summary, "MinBetaChange", 0.000000000001)
-        Dim rows As ValueType = summary.GetType().GetField("NumRows").GetValue(summary)
-        rows = SetField(rows, "Total", 4)
-        summary = SetField(summary, "NumRows", rows)
-        Dim model As ValueType = Activator.CreateInstance(t.GetNestedType("GeoSubModelType", BindingFlags.NonPublic))
-        model = SetField(model, "NumActiveXs", 1)
-        model = SetField(model, "IXD", New Integer() {0, 1})
-        Dim pointType = t.GetNestedType("DataPoint", BindingFlags.NonPublic)
-        Dim points = Array.CreateInstance(pointType, 5)
-        Dim counts() As Double = {0, 1, 2, 3, 6}
-        For i As Integer = 1 To 4
-            Dim p As ValueType = Activator.CreateInstance(pointType)
-            p = SetField(p, "D", counts(i)) : p = SetField(p, "F", 1.0) : p = SetField(p, "X", New Double() {0, 1})
-            points.SetValue(p, i)
+        ' No file reads the model, the variables or the limits from the panel: they are set here.
+        ' Mdl.Vars lists the model's variable X (sheet column 62), then the response Y (column 63).
+        Dim summary As New BRAVATRO.GeoRegCode.GeoRegSumType
+        With summary
+            .Mdl.InModel = "X" : .Mdl.Intercept = 1 : .Mdl.NumXVars = 1
+            ReDim .Mdl.Vars(2)
+            .Mdl.Vars(1).VarName = "X" : .Mdl.Vars(1).Var.VarNo = 62
+            .Mdl.Vars(2).VarName = "Y" : .Mdl.Vars(2).Var.VarNo = 63
+            .Mdl.VLab = New String() {"", "X", "Y"}
+            .NumVars = 2 : .NumNXVars = 1 : .YVarNo = 63 : .YPos = 2
+            .MaxIterations = 200 : .MinBetaChange = 0.000000000001
+        End With
+        t.GetField("_summary", Hidden).SetValue(geo, summary)
+        Dim columns(2) As ValueModule.ValueType
+        columns(1).VarNo = 62 : columns(2).VarNo = 63
+        t.GetField("_valueTypes", Hidden).SetValue(geo, columns)
+        t.GetField("_rowCount", Hidden).SetValue(geo, 4)
+        t.GetField("_iterationLimit", Hidden).SetValue(geo, 63)
+
+        Dim records(900) As PlotData.VariableInfo
+        For i As Integer = 0 To 900
+            records(i).Values = New Object() {0}
         Next
-        Using panel As New BRAVATRO.PanelFrm()
-            Dim args() As Object = {summary, model, points, panel}
-            t.GetMethod("FitLogisticModel", Hidden).Invoke(New BRAVATRO.GeoRegCode(), args)
-            Dim beta = CType(args(1).GetType().GetField("Beta").GetValue(args(1)), Double())
-            Assert.Equal(Math.Log(3), beta(1), 6)
-        End Using
+        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
+        Dim xs() As Double = {0, 0, 1, 1}
+        Dim ys() As Double = {0, 4, 1, 11}
+        Dim frm As New BRAVATRO.OutputFrm(DpiScaler.SizeMode.Normal, 1)
+        frm.StartOutputFrm()
+        Dim previous As BRAVATRO.OutputFrm = ReportSettings.EditorHost
+        ReportSettings.EditorHost = frm
+        ReportSettings.LayoutSettings.MaxCount = 100
+        ReportSettings.LayoutSettings.CurrentCount = 0
+        Try
+            For r As Integer = 1 To 4
+                ExportHelpers.SetCellValueSafe(sheet, r, 62, xs(r - 1))
+                ExportHelpers.SetCellValueSafe(sheet, r, 63, ys(r - 1))
+            Next
+            Using panel As New BRAVATRO.PanelFrm()
+                geo.Run(384, records, panel)
+            End Using
+        Finally
+            ReportSettings.EditorHost = previous
+            For r As Integer = 1 To 4
+                ExportHelpers.SetCellValueSafe(sheet, r, 62, "")
+                ExportHelpers.SetCellValueSafe(sheet, r, 63, "")
+            Next
+        End Try
+        Dim text = frm.textControl1.Text
+        frm.Dispose()
+        Dim model = CType(t.GetField("_subModel", Hidden).GetValue(geo), BRAVATRO.GeoRegCode.GeoSubModelType)
+        Assert.Equal(Math.Log(2), model.Beta(1), 6)
+        Assert.Equal(Math.Log(3), model.Beta(2), 6)
+        ' The coefficient table is written (its title).
+        Assert.Contains(StringTable2.GetText(547827), text)
     End Sub
 End Class

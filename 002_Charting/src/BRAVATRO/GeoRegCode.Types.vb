@@ -42,7 +42,7 @@ Partial Public NotInheritable Class GeoRegCode
     ''' (iterations, dispersion, subset search), the term status, the fit statistics and the
     ''' storage of saved values.
     ''' </summary>
-    Private Structure GeoRegSumType
+    Friend Structure GeoRegSumType
         Public Mdl As Charting.Statistics.MdlModelType
         Public S As Charting.StatTypes.StorageType
         Public NumRows As Charting.Network.MRNumRowsType
@@ -98,7 +98,7 @@ Partial Public NotInheritable Class GeoRegCode
     ''' (Beta(0) the dispersion) with the Newton step's gradient and Hessian, the log likelihoods,
     ''' deviance, pseudo R-squared and information criteria.
     ''' </summary>
-    Private Structure GeoSubModelType
+    Friend Structure GeoSubModelType
         Implements ICloneable
         Public NumActiveXs As Integer
         Public IXD() As Integer

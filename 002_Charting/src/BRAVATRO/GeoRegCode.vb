@@ -46,6 +46,9 @@ Partial Public NotInheritable Class GeoRegCode
     Private _rawValues() As Object
     Private _filteredFactors() As StatisticalTypes.FactorType
     Private _scaleBuffer() As Double
+    ' The regression and its fitted model, which Run hands from step to step.
+    Private _summary As GeoRegSumType
+    Private _subModel As GeoSubModelType
 
     ''' <summary>
     ''' Newton fit of a count model with a dispersion term. Beta(0) is the dispersion and
@@ -436,6 +439,31 @@ Partial Public NotInheritable Class GeoRegCode
         _dataRecords = Records
         _panelForm = Frm
         LoadLabelTexts()
+        ReDim _rulers(13)
+        ReDim _formatStrings(14)
+        ' The first label text is the report's title, as in the other report headers.
+        _header.PageTitle.Title = _labelTexts(1)
+        ' The model statement (Mdl.InModel) becomes the term list BuildModelTerms reads (OutModel).
+        ModelFitter.ParseModelFormula(_summary.Mdl)
+        _summary.FormError = _summary.Mdl.FormError
+        If Len(_summary.FormError) = 0 Then BuildModelData(_summary, _subModel)
+        If Len(_summary.FormError) = 0 Then RunRegression(_summary, _subModel)
+        If Len(_summary.FormError) > 0 Then
+            RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _summary.FormError)
+            Exit Sub
+        End If
+        WriteModelReport(_summary, _subModel)
+        ' The subset tables exist only when a subset search ran (SSType other than 0).
+        If _summary.SSType <> 0 Then
+            WriteSubsetTable(_summary, _subModel)
+            WriteSubModelReport(_summary)
+        End If
+        WriteTermTests(_summary, _subModel)
+        WriteCoefficientTable(_summary, _subModel)
+        WriteCoefficients(_summary, _subModel)
+        WriteEquation(_summary, _subModel)
+        WriteSummaryReport(_summary)
+        WriteRegressionReport(_summary, _subModel)
     End Sub
 End Class
 End Namespace
