@@ -5,7 +5,7 @@ Partial Public NotInheritable Class GeoRegCode
     ''' <summary>
     ''' One row of the count regression: the count D, its frequency F, the exposure PassIndex with
     ''' its log LnT (the offset of the fit), the values X, the design row JDX and the
-    ''' categories CIndx, whether the row is missing or excluded, and what the fit leaves: the
+    ''' categories CIndx, the flags of an invalid count, weight or time (YVar, FVar, TVar), and what the fit leaves: the
     ''' prediction, the raw, Pearson and deviance residuals, and the claim figures of the report.
     ''' </summary>
     Private Structure DataPoint
@@ -22,8 +22,6 @@ Partial Public NotInheritable Class GeoRegCode
         Public YVar As Integer
         Public FVar As Integer
         Public TVar As Integer
-        Public MissingFlag As Integer
-        Public ExcludeFlag As Integer
         Public Predicted As Double
         Public Residual As Double
         Public PearsonResidual As Double

@@ -52,7 +52,7 @@ Partial Public NotInheritable Class GeoRegCode
 
     ''' <summary>
     ''' Newton fit of a count model with a dispersion term. Beta(0) is the dispersion and
-    ''' Beta(1..NumActiveXs) are slopes on the X columns picked through IXD. Rows 1..NumRows.Total
+    ''' Beta(1..NumActiveXs) are slopes on the design columns (JDX) picked through IXD. Rows 1..NumRows.Total
     ''' of MySection are read, and every row gets a fitted value.
     ''' </summary>
     Private Sub FitLogisticModel(ByRef MyRowSum As GeoRegSumType, ByRef MySubModel As GeoSubModelType, ByRef MySection() As DataPoint, ByRef w_Frm As PanelFrm)
@@ -143,7 +143,7 @@ Partial Public NotInheritable Class GeoRegCode
                 With MySection(j)
                     temp1 = .LnT
                     For i = 1 To MySubModel.NumActiveXs
-                        temp1 = temp1 + MySubModel.Beta(i) * .X(MySubModel.IXD(i))
+                        temp1 = temp1 + MySubModel.Beta(i) * .JDX(MySubModel.IXD(i))
                     Next i
                     ' Exp overflows a Double just above 709, so linear predictors from 700 up are
                     ' capped at 1E+300.
@@ -157,7 +157,7 @@ Partial Public NotInheritable Class GeoRegCode
                     ' 0.5 give sqrt(12), about 3.46.
                     SampleMean = Sqrt(Abs(.Predicted + MySubModel.Beta(0) * .Predicted * .Predicted))
 
-                    If (.MissingFlag = 0) And (.ExcludeFlag = 0) Then
+                    If (.YVar = 0) And (.FVar = 0) Then
 
                         TempIteration = TempIteration + 1
                         ' Weights are captured only on the first pass, packed by the count of used
@@ -214,12 +214,12 @@ Partial Public NotInheritable Class GeoRegCode
                                         If LogMean > 0.0# Then u = u + .Predicted * MinDisp / LogMean
                                         MySubModel.Hess(0, 0) = MySubModel.Hess(0, 0) + .F * u
                                     Case Else
-                                        x_Over_Mu = .X(MySubModel.IXD(i))
+                                        x_Over_Mu = .JDX(MySubModel.IXD(i))
                                         MySubModel.Grad(i) = MySubModel.Grad(i) + .F * x_Over_Mu * ((.D - .Predicted) / LogMean)
                                         ' Only the upper triangle is accumulated, and each entry
                                         ' is mirrored, so the slope block stays symmetric.
                                         For l = i To MySubModel.NumActiveXs
-                                            log_Mu_plus_X = .X(MySubModel.IXD(l))
+                                            log_Mu_plus_X = .JDX(MySubModel.IXD(l))
                                             If LogMean > 0.0# Then
                                                 MySubModel.Hess(i, l) = MySubModel.Hess(i, l) + .F * x_Over_Mu * log_Mu_plus_X * .Predicted / LogMean
                                                 MySubModel.Hess(l, i) = MySubModel.Hess(i, l)
@@ -240,7 +240,7 @@ Partial Public NotInheritable Class GeoRegCode
                             If (.Residual < 0.0#) Then .DevianceResidual = -.DevianceResidual
                         End If
                     Else
-                        ' Missing or excluded rows carry -1.7E+308 as a marker, and the same
+                        ' Rows with an invalid count or weight carry -1.7E+308 as a marker, and the same
                         ' marker flags undefined criteria below.
                         .DevianceResidual = -1.7E+308
                         .PearsonResidual = -1.7E+308
