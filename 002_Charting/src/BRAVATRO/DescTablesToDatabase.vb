@@ -635,6 +635,12 @@ Namespace BRAVATRO
             FieldTable = Records
             PanelForm = Frm
             InitRulers()
+            ' One table per group of data rows (RowGroups), with its plots when plots are on.
+            ReDim ColumnTables(NumGroups)
+            For group As Integer = 1 To NumGroups
+                FillGroupTable(group, ColumnTables(group))
+                PlotTables(group, 1, ColumnTables(group), ColumnTables(group), GroupTableOptions)
+            Next
         End Sub
     End Class
 End Namespace
