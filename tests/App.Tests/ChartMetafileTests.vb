@@ -41,14 +41,24 @@ Public Class ChartMetafileTests
         Return d
     End Function
 
-    ' The top of the numeric axis of the box plot drawn (its metafile made) from the values.
+    ' The top of the numeric axis of the box plot drawn (its metafile made) from the values, through the
+    ' entry of the box-plot procedure (PlotReportBuilder, case 74): its input as the step before leaves it,
+    ' record 0 holding the chart's settings (none: the defaults).
     Private Shared Function BoxPlotTop(ByVal values() As Double, ByVal file As String) As Double
         Dim d As BoxPlotModule.BoxPlotInStructure = TwoGroups(values, file)
         d.SPL.Formtype = BRAVATRO.Enums._FormType.BoxPlotFrm1
-        Dim e As New BoxPlotModule.BoxPlotStructure
-        e.LoadParameters(d.SPL.Formtype, 0, "")
-        BoxPlotModule.DrawBoxPlot(d, e, New System.ComponentModel.BackgroundWorker)
-        Assert.True(IO.File.Exists(file))
+        Dim builder As New PlotReportBuilder
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        builder.GetType().GetField("boxPlotIn", flags).SetValue(builder, d)
+        Dim records(0) As PlotData.VariableInfo
+        records(0).Values = {""}
+        Using panel As New BRAVATRO.PanelFrm()
+            builder.Run(36, 74, records, panel)
+        End Using
+        Dim made As String = CType(builder.GetType().GetField("labelsExtra", flags).GetValue(builder), String())(1)
+        Assert.True(IO.File.Exists(made))
+        FileHelpers.DeleteFile(made)
+        Dim e = CType(builder.GetType().GetField("boxPlot", flags).GetValue(builder), BoxPlotModule.BoxPlotStructure)
         Return e.Axis(e.Meta.LoNum).Ref.DataMax
     End Function
 

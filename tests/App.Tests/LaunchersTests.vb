@@ -2,6 +2,14 @@ Imports Charting
 
 <Collection("Chart defaults")>
 Public Class LaunchersTests
+    Private Shared Sub SetField(target As Object, name As String, value As Object)
+        target.GetType().GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(target, value)
+    End Sub
+
+    Private Shared Function GetField(target As Object, name As String) As Object
+        Return target.GetType().GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(target)
+    End Function
+
     ' The late-bound report window RunPieChart writes its note into.
     Public Class NotesHolder
         Public Property RichTextBox1 As New System.Windows.Forms.RichTextBox
@@ -19,8 +27,20 @@ Public Class LaunchersTests
         Dim variables(1) As PlotData.VariableInfo
         variables(0).Values = {0}
         variables(1).Values = {""}
+        ' The slices as the step before the chart leaves them; records 0 and 1 hold the edit flag and settings.
         Dim launcher As New PieChartLauncher
-        launcher.RunPieChart(3, values, names, labels, count, files, 0, 1, variables, New NotesHolder)
+        SetField(launcher, "sliceCount", 3)
+        SetField(launcher, "predictedSums", values)
+        SetField(launcher, "pieStrings", names)
+        SetField(launcher, "labelSubstitutes", labels)
+        SetField(launcher, "rowIndex", 0)
+        SetField(launcher, "columnIndex", 1)
+        SetField(launcher, "reportObject", New NotesHolder)
+        Using panel As New BRAVATRO.PanelFrm()
+            launcher.Run(89, variables, panel)
+        End Using
+        count = CInt(GetField(launcher, "sheetCount"))
+        files = CType(GetField(launcher, "labelsExtra"), String())
         Try
             Assert.Equal(1, count)
             Assert.True(IO.File.Exists(files(1)))
@@ -60,10 +80,21 @@ Public Class LaunchersTests
         labels.SetDefaults()
         Dim files() As String = Nothing
         Dim count As Integer = 0
+        ' The rows as the step before the chart leaves them; records 0 and 1 hold the edit flag and settings.
+        Dim records(1) As PlotData.VariableInfo
+        records(0).Values = {0}
+        records(1).Values = {""}
+        Dim launcher As New SurfacePlotLauncher
+        SetField(launcher, "validRowsCount", 4)
+        SetField(launcher, "plotArray", xyz)
+        SetField(launcher, "labelSubstitutes", labels)
+        SetField(launcher, "rowIndex", 0)
+        SetField(launcher, "columnIndex", 1)
         Using panel As New BRAVATRO.PanelFrm()
-            Dim launcher As New SurfacePlotLauncher
-            launcher.ShowSurfacePlot(0, 4, xyz, labels, count, files, 0, "", panel)
+            launcher.Run(92, records, panel)
         End Using
+        count = CInt(GetField(launcher, "graphNumber"))
+        files = CType(GetField(launcher, "outputLines"), String())
         Try
             Assert.Equal(1, count)
             Assert.True(New IO.FileInfo(files(1)).Length > 0)

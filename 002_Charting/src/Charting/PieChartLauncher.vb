@@ -105,10 +105,13 @@ Namespace Charting
         ''' <summary>
         ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
         ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold.
-        ''' The steps that build this procedure's input for the parts below are not in the files, so
-        ''' after taking its inputs it starts nothing, like an id with no case.
+        ''' The step that builds the slices is not in the files: it leaves the slices in sliceCount,
+        ''' predictedSums and pieStrings, the chart's labels in labelSubstitutes, the records holding the
+        ''' edit flag and the chart's settings in rowIndex and columnIndex, and the report window in
+        ''' reportObject; the chart is drawn from them.
         ''' </summary>
         Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+            RunPieChart(sliceCount, predictedSums, pieStrings, labelSubstitutes, sheetCount, labelsExtra, rowIndex, columnIndex, Records, reportObject)
         End Sub
     End Class
 

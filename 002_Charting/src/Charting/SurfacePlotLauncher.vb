@@ -84,10 +84,12 @@ Friend NotInheritable Class SurfacePlotLauncher
 	''' <summary>
 	''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
 	''' the panel, from which the steps read their inputs, and runs the steps the fragments hold.
-	''' The steps that build this procedure's input for the parts below are not in the files, so
-	''' after taking its inputs it starts nothing, like an id with no case.
+	''' The step that reads the X, Y, Z rows is not in the files: it leaves them in plotArray and
+	''' validRowsCount, the chart's labels in labelSubstitutes and the records holding the edit flag
+	''' and the chart's settings in rowIndex and columnIndex; the surface is drawn from them.
 	''' </summary>
 	Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
+		ShowSurfacePlot(contourSubType, validRowsCount, plotArray, labelSubstitutes, graphNumber, outputLines, CInt(Records(rowIndex).Values(0)), Records(columnIndex).Values(0), Frm)
 	End Sub
 End Class
 End Namespace

@@ -1,0 +1,74 @@
+Imports System.Reflection
+Imports Charting
+
+' The plot procedures run from the entry PanelFrm.RunProcedure calls (behind its licence check).
+' Inputs that no fragment reads from the panel's records are set on the procedure's fields, as the
+' step that computes them would leave them.
+<Collection("Chart defaults")>
+Public Class PlotFamiliesEntryTests
+    Private Shared Sub SetField(target As Object, name As String, value As Object)
+        target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(target, value)
+    End Sub
+
+    Private Shared Function GetField(target As Object, name As String) As Object
+        Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
+    End Function
+
+    Private Shared Function Cells(count As Integer) As PlotData.VariableInfo()
+        Dim records(count) As PlotData.VariableInfo
+        For i As Integer = 0 To count
+            records(i).Values = New Object() {0}
+        Next
+        Return records
+    End Function
+
+    Private Shared Sub DeleteFiles(files() As String)
+        If files Is Nothing Then Return
+        For Each f In files
+            If Not String.IsNullOrEmpty(f) Then FileHelpers.DeleteFile(f)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub SideBySideBarsOneChartPerSecondFactorLevel()
+        ChartMetafileTests.LoadChartDefaults()
+        ' Cell means X(level of factor 2, level of factor 1): 2 levels of factor 2, 3 of factor 1.
+        Dim x(2, 3) As Double
+        x(1, 1) = 1 : x(1, 2) = 2 : x(1, 3) = 3
+        x(2, 1) = 4 : x(2, 2) = 5 : x(2, 3) = 6
+        Dim builder As New PlotDataBuilder2
+        SetField(builder, "X", x)
+        SetField(builder, "NLV1", 3)
+        SetField(builder, "NLV2", 2)
+        SetField(builder, "LVL1T", New String() {"", "a", "b", "c"})
+        SetField(builder, "LVL2T", New String() {"", "p", "q"})
+        SetField(builder, "WQ", "T")
+        SetField(builder, "validRowsCount", 6)
+        SetField(builder, "Who", BRAVATRO.Enums._FormType.BarChartFrm1)
+        SetField(builder, "Lyn", BarChartRenderer.PlotKind.Standard)
+        ' The chart's settings (record 6): the bars' base line at 0 (the default one is hidden string 5584).
+        Dim chart As BarChartRenderer.BarChartStructure
+        chart.PlotType = BarChartRenderer.PlotKind.Standard
+        chart.ParseFields(BRAVATRO.Enums._FormType.BarChartFrm1, "")
+        chart.CustomExtendLine = True
+        chart.BarExtendLine.Txt = "0"
+        Dim records = Cells(7)
+        records(6).Values(0) = chart.ToSerializedString()
+        Using panel As New BRAVATRO.PanelFrm()
+            builder.Run(49, 0, 87, records, panel)
+        End Using
+        Dim files = CType(GetField(builder, "labelsExtra"), String())
+        Try
+            Assert.Null(GetField(builder, "errorMessage"))
+            ' Mode 0: one chart per level of factor 2 (2 charts), each with factor 1's 3 bars; the
+            ' last one holds row 2 of X: 4, 5, 6.
+            Assert.Equal(2, CInt(GetField(builder, "ret1")))
+            Assert.True(IO.File.Exists(files(2)))
+            Dim d = CType(GetField(builder, "I4PLOT"), BoxPlotModule.BoxPlotInStructure)
+            Assert.Equal(3, d.SPL.NumGroups)
+            Assert.Equal({4.0, 5.0, 6.0}, d.XYData.Skip(1).Select(Function(p) p.Y).ToArray())
+        Finally
+            DeleteFiles(files)
+        End Try
+    End Sub
+End Class
