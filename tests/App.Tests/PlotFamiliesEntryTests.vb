@@ -127,4 +127,79 @@ Public Class PlotFamiliesEntryTests
         Assert.Equal(0.35355, lags(1), 5)
         Assert.Equal(-0.22981, lags(2), 5)
     End Sub
+    <Fact>
+    Public Sub TwoSampleBoxPlotOfTwoColumns()
+        ChartMetafileTests.LoadChartDefaults()
+        ' Group 1 = 4, 1, 3, 2 in column 60, group 2 = 10, 30, 20 in column 61 (its row 4 empty).
+        ' Sorted: 1, 2, 3, 4 (median (2 + 3) / 2 = 2.5, mean 2.5) and 10, 20, 30 (median 20, mean 20).
+        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
+        Dim one() As Object = {4, 1, 3, 2}
+        Dim two() As Object = {10, 30, 20, ""}
+        Dim builder As New BoxPlotBuilder2
+        Dim factors(2) As StatisticalTypes.FactorType
+        factors(1).Var.VarNo = 60 : factors(1).VarName = "A"
+        factors(2).Var.VarNo = 61 : factors(2).VarName = "B"
+        SetField(builder, "_factorsAll", factors)
+        SetField(builder, "_factorIndexOne", 1)
+        SetField(builder, "_factorIndexTwo", 2)
+        SetField(builder, "_startIndex", 1)
+        SetField(builder, "_endIndex", 4)
+        SetField(builder, "_sampleCount", 4)
+        Dim notes(89) As String
+        For i As Integer = 0 To 89
+            notes(i) = "n"
+        Next
+        SetField(builder, "_labels", notes)
+        SetField(builder, "_boxPlotSeries", New Network.PairedStatistic(0) {})
+        SetField(builder, "_rulers", New PlotData.RulerType(12) {})
+        Dim he As New PlotData.HeType
+        he.PageTitle.Title = "T"
+        he.FirstTopTitle = 1
+        SetField(builder, "_heType", he)
+        ' The box plot and the probability plots are asked for.
+        SetField(builder, "_totalRowsTwo", 1)
+        SetField(builder, "_rowOffset", 1)
+        Dim columns As Integer = ReportSettings.SortColumnIndex
+        ReportSettings.SortColumnIndex = 100
+        Dim frm As New BRAVATRO.OutputFrm(DpiScaler.SizeMode.Normal, 1)
+        frm.StartOutputFrm()
+        Dim previous As BRAVATRO.OutputFrm = ReportSettings.EditorHost
+        ReportSettings.EditorHost = frm
+        ReportSettings.LayoutSettings.MaxCount = 100
+        ReportSettings.LayoutSettings.CurrentCount = 0
+        Try
+            For r As Integer = 1 To 4
+                ExportHelpers.SetCellValueSafe(sheet, r, 60, one(r - 1))
+                ExportHelpers.SetCellValueSafe(sheet, r, 61, two(r - 1))
+            Next
+            Using panel As New BRAVATRO.PanelFrm()
+                builder.Run(12, Cells(40), panel)
+            End Using
+        Finally
+            ReportSettings.SortColumnIndex = columns
+            ReportSettings.EditorHost = previous
+            frm.Dispose()
+            For r As Integer = 1 To 4
+                ExportHelpers.SetCellValueSafe(sheet, r, 60, "")
+                ExportHelpers.SetCellValueSafe(sheet, r, 61, "")
+            Next
+        End Try
+        Dim files = CType(GetField(builder, "_seriesNames"), String())
+        Try
+            Dim first = CType(GetField(builder, "_groupOneStats"), TestResultTypes.MeanType)
+            Dim second = CType(GetField(builder, "_groupTwoStats"), TestResultTypes.MeanType)
+            Assert.Equal(4.0, first.N)
+            Assert.Equal(2.5, first.Median)
+            Assert.Equal(3.0, second.N)
+            Assert.Equal(20.0, second.Median)
+            Assert.Equal(20.0, second.Mean)
+            ' Two probability plots and the box plot; the box plot's rows: group 1's four, then group 2's three.
+            Assert.Equal(3, CInt(GetField(builder, "_minColumn")))
+            Dim box = CType(GetField(builder, "_boxPlotInput"), BoxPlotModule.BoxPlotInStructure)
+            Assert.Equal(7, box.SPL.NumRows)
+            Assert.Equal({1, 1, 1, 1, 2, 2, 2}, box.XYData.Skip(1).Select(Function(p) p.Group).ToArray())
+        Finally
+            DeleteFiles(files)
+        End Try
+    End Sub
 End Class

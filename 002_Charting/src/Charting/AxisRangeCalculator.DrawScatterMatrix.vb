@@ -11,6 +11,14 @@ Partial Module AxisRangeCalculator
         Dim plotIn As ChartStructures.ScatterPlotInType
         Dim plot As ChartStructures.ScatterPlotType
 
+        ' The drawing reads each group's count from CG (RoutineSet 0); a plain scatter plot's callers
+        ' fill no fit groups, so the counts are those of its rows.
+        If settings.CG Is Nothing Then
+            ReDim settings.CG(settings.NumGroups)
+            For row As Integer = 1 To Math.Min(settings.NumRows, plotData.GetUpperBound(0))
+                If plotData(row).Group >= 0 And plotData(row).Group <= settings.NumGroups Then settings.CG(plotData(row).Group).NumObs += 1
+            Next row
+        End If
         plotIn.SPL = settings
         plotIn.XYData = plotData
         plotIn.InString = inputText

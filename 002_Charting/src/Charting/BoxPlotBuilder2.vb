@@ -342,13 +342,18 @@ Partial Friend NotInheritable Class BoxPlotBuilder2
     ''' <summary>
     ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
     ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold in
-    ''' their order (reading and set-up first).
+    ''' their order (reading and set-up first). The groups come from two columns when no grouping
+    ''' variable is given (_breakParams.NumVars 0, as the box plot's labels tell), else from one column
+    ''' split by its grouping codes.
     ''' </summary>
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         _columns = Records
         _panel = Frm
-        ReadGroupedRows()
-        ReadFactorGroups()
+        If _breakParams.NumVars = 0 Then
+            ReadGroupedRows()
+        Else
+            ReadFactorGroups()
+        End If
         RunBoxPlotAnalysis()
         BuildLayout()
     End Sub

@@ -17,8 +17,8 @@ Partial Module BoxPlotModule
 		Dim tempobject As Object
 
 		tempobject = SP
-        ' This call is late-bound, so SP must expose OutputTextBox at run time.
-        RichTextHelper.AppendNote(tempobject.OutputTextBox, SPInStruc.SPL.OutMsg)
+        ' This call is late-bound: the note goes to the panel's notes box, as every other note.
+        RichTextHelper.AppendNote(tempobject.RichTextBox_Notes, SPInStruc.SPL.OutMsg)
 
 		' With no rows, no graph is counted, no file name is reserved and nothing is drawn.
 		If SPInStruc.SPL.NumRows > 0 Then
