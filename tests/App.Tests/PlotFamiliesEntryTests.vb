@@ -202,4 +202,17 @@ Public Class PlotFamiliesEntryTests
             DeleteFiles(files)
         End Try
     End Sub
+    <Fact>
+    Public Sub DesignTypeZeroRefusesTwoFactors()
+        ' Design type 0 is laid out for 3 to 6 factors only: 2 factors end with the message and no rows.
+        ' (The layouts themselves are hidden strings, 921822 on, so the designs that run need the table.)
+        Dim layout As New RulerLayout2
+        SetField(layout, "designType", 0)
+        SetField(layout, "factorCount", 2)
+        Using panel As New BRAVATRO.PanelFrm()
+            layout.Run(30, Cells(1), panel)
+        End Using
+        Assert.Equal(StringTable2.GetText(923823), GetField(layout, "errorMessage"))
+        Assert.Null(GetField(layout, "designRows"))
+    End Sub
 End Class
