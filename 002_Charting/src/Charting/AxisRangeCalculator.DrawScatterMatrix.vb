@@ -20,8 +20,6 @@ Partial Module AxisRangeCalculator
             Next row
         End If
         plotIn.SPL = settings
-        ' A plain scatter plot carries no curve-fit groups: each group's fitted count is then 0.
-        If settings.CG Is Nothing Then ReDim plotIn.SPL.CG(settings.NumGroups)
         plotIn.XYData = plotData
         plotIn.InString = inputText
         plot.PlotSubType = settings.PlotSubType
