@@ -44,6 +44,30 @@ Public Class DescriptiveEntryTests
         End Try
     End Sub
 
+    Private Shared Function Report(title As String) As PlotData.HeType
+        Dim he As New PlotData.HeType
+        he.PageTitle.Title = title
+        he.FirstTopTitle = 1
+        Return he
+    End Function
+
+    ' Runs the action with a fresh output window as the report's target and gives back its text.
+    Private Shared Function ReportText(run As Action) As String
+        Dim frm As New BRAVATRO.OutputFrm(DpiScaler.SizeMode.Normal, 1)
+        frm.StartOutputFrm()
+        Dim previous As BRAVATRO.OutputFrm = ReportSettings.EditorHost
+        ReportSettings.EditorHost = frm
+        ReportSettings.LayoutSettings.MaxCount = 100
+        ReportSettings.LayoutSettings.CurrentCount = 0
+        Try
+            run()
+            Return frm.textControl1.Text
+        Finally
+            ReportSettings.EditorHost = previous
+            frm.Dispose()
+        End Try
+    End Function
+
     <Fact>
     Public Sub OneColumnGivesTheHandMeanAndStandardDeviation()
         ' 2, 4, 4, 4, 5, 5, 7, 9: sum 40, mean 5; squared deviations 9+1+1+1+0+0+4+16 = 32,
@@ -66,5 +90,57 @@ Public Class DescriptiveEntryTests
         Assert.Equal(5.0, stats.Mean, 12)
         Assert.Equal(Math.Sqrt(32 / 7.0), stats.StdDev, 12)
         Assert.Equal(4.5, stats.Median, 12)
+    End Sub
+
+    <Fact>
+    Public Sub TwoCategoryRunsTestGivesTheHandZ()
+        ' Categories 1 1 2 2 2 1: three runs of groups of 3 and 3. Expected runs 2*3*3/6 + 1 = 4,
+        ' variance 2*3*3*(2*3*3 - 6) / (6^2 * 5) = 1.2, so z = (3 - 4) / Sqrt(1.2).
+        Dim values() As Double = {1, 1, 2, 2, 2, 1}
+        Dim rs As New DescriptiveStats()
+        SetField(rs, "_passCount", 1)
+        SetField(rs, "_varNumbers", New Integer() {0, 71})
+        SetField(rs, "_sampleCount", 6)
+        SetField(rs, "_maxValue", 100.0)
+        SetField(rs, "_currentItem", New ProbabilityCalculator.ChartInput With {.Mode = ProbabilityCalculator.ComputeMode.Detailed})
+        Dim items(6) As ProbabilityCalculator.DistributionState
+        For i As Integer = 1 To 3
+            items(i).Selected = True
+        Next
+        SetField(rs, "_items", items)
+        SetField(rs, "_rulers", New PlotData.RulerType(10) {})
+        SetField(rs, "_heType", Report("Runs test"))
+        SetField(rs, "_columnWidths", New Integer(4) {})
+        Using panel As New BRAVATRO.PanelFrm()
+            ReportText(Sub() WithColumn(71, values, Sub() rs.Run(334, Cells(160), panel)))
+        End Using
+        items = CType(GetField(rs, "_items"), ProbabilityCalculator.DistributionState())
+        Assert.Equal(3.0, items(2).Runs)
+        Assert.Equal(4.0, items(2).MeanRuns, 12)
+        Assert.Equal(-1 / Math.Sqrt(1.2), items(2).Z, 9)
+    End Sub
+
+    <Fact>
+    Public Sub PairedColumnsGiveTheHandTAndCorrelation()
+        ' Pairs (1, 2), (3, 6), (5, 7): means 3 and 5, cross products 6 + 0 + 4 = 10, sums of
+        ' squares 8 and 14, so r = 10 / Sqrt(112). Differences -1, -3, -2: mean -2, s = 1,
+        ' t against the hypothesized difference 0 = -2 / (1 / Sqrt(3)).
+        Dim pb As New PageBuilder()
+        SetField(pb, "_labelNames", Texts(99))
+        SetField(pb, "_firstVarNumbers", New Integer() {0, 72})
+        SetField(pb, "_secondVarNumbers", New Integer() {0, 73})
+        SetField(pb, "_groupIndex", 1)
+        SetField(pb, "_rowCount", 3)
+        SetField(pb, "_firstRow", 1)
+        SetField(pb, "_lastRow", 3)
+        SetField(pb, "SignificanceLevel", 0.05)
+        SetField(pb, "SecondaryStat", 0.05)
+        SetField(pb, "PlotSeriesList", New Network.PairedStatistic(0) {})
+        Using panel As New BRAVATRO.PanelFrm()
+            WithColumn(72, New Double() {1, 3, 5}, Sub() WithColumn(73, New Double() {2, 6, 7}, Sub() pb.Run(21, Cells(160), panel)))
+        End Using
+        Assert.Equal(10 / Math.Sqrt(112), CDbl(GetField(pb, "ScaledRatio")), 12)
+        Dim t = CType(GetField(pb, "ConfidenceOptions"), TestResultTypes.ConfidenceSettings).T
+        Assert.Equal(-2 * Math.Sqrt(3), t.TValue, 9)
     End Sub
 End Class

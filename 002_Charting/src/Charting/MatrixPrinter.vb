@@ -416,8 +416,9 @@ Partial Module MatrixPrinter
 								cellCol = 1
 							End If
 							value = cells(cellRow, cellCol)
-							' -1.7E+308 marks a missing value and is printed as DBNull.
-							If value = -1.7E+308 Then value = DBNull.Value
+							' -1.7E+308 marks a missing value and is printed as DBNull; a text cell is
+							' printed as it is.
+							If IsNumeric(value) AndAlso value = -1.7E+308 Then value = DBNull.Value
 							If FixedColumnFormat > "" Then
 								ReportPrinter.AppendSegment(1, text, FormatHelpers.FormatNumber(value, FixedColumnFormat), Dbl, he)
 							Else
@@ -439,7 +440,7 @@ Partial Module MatrixPrinter
 								kind = ReportPrinter.SegmentKind.Plain
 							End If
 							value = cells(cellRow, cellCol)
-							If value = -1.7E+308 Then value = DBNull.Value
+							If IsNumeric(value) AndAlso value = -1.7E+308 Then value = DBNull.Value
 							' valueType 0 prints the value, formatted when a format is set.
 							' valueType 1 treats negative values separately. Any other valueType
 							' writes no data cells.

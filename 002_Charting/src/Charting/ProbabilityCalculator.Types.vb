@@ -92,7 +92,15 @@ Partial Module ProbabilityCalculator
         Public Mode As ComputeMode
         Public Horizon_Level As ComputeMode
         Public N As Integer
-        Public SampleCount As Integer
+        ''' <summary>The rows to read (N): ApplyVariableFormat sets it under this name.</summary>
+        Public Property SampleCount As Integer
+            Get
+                Return N
+            End Get
+            Set(ByVal value As Integer)
+                N = value
+            End Set
+        End Property
         Public SampleSize As Integer
         Public TrueHalf As Integer
         Public SampleMean As Double
