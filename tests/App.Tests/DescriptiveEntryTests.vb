@@ -143,4 +143,26 @@ Public Class DescriptiveEntryTests
         Dim t = CType(GetField(pb, "ConfidenceOptions"), TestResultTypes.ConfidenceSettings).T
         Assert.Equal(-2 * Math.Sqrt(3), t.TValue, 9)
     End Sub
+
+    <Fact>
+    Public Sub CrossoverNeedsTwoSubjectsInEachSequence()
+        ' Four subjects with both periods, three in sequence 1 and one in sequence 2: enough rows
+        ' (4) but sequence 2 has fewer than two, so the run ends with that message in the notes
+        ' before any table.
+        Dim rb As New ReportBuilder8()
+        Dim readings(3) As ValueModule.ValueType
+        For i As Integer = 1 To 3
+            readings(i).VarNo = 73 + i
+            readings(i).InternalType = BRAVATRO.Enums._InternalType.Numeric
+        Next
+        SetField(rb, "Readings", readings)
+        SetField(rb, "Repeat", 4)
+        SetField(rb, "PlotMakers", New PlotData.ScatPlotMakeType(1) {})
+        SetField(rb, "_factors", New StatisticalTypes.FactorType(2) {})
+        Using panel As New BRAVATRO.PanelFrm()
+            WithColumn(74, New Double() {10, 11, 9, 13}, Sub() WithColumn(75, New Double() {12, 14, 10, 10}, Sub() WithColumn(76, New Double() {1, 1, 1, 2}, Sub() rb.Run(145, Cells(160), panel))))
+            Assert.Equal(StringTable2.GetText(872106), panel.RichTextBox_Notes.Text.Split(New String() {vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries).Last())
+        End Using
+        Assert.Equal(3, CType(GetField(rb, "Cells"), CurveFit.SectionInfo())(1).Difference.validRowsCount)
+    End Sub
 End Class

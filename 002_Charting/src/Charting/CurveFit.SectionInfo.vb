@@ -13,13 +13,53 @@ Partial Module CurveFit
         Public Periods() As CFCellStatsType
         Public Total As CFCellStatsType
         Public Difference As CFCellStatsType
-        Public Stats() As CFCellStatsType
-        Public Items() As CFCellStatsType
-        Public Levels() As CFCellStatsType
-        Public Values() As CFCellStatsType
+        ' The report steps name the periods' statistics Stats, Items, Levels and Values; the
+        ' reading step (BuildReport2) fills them as Periods: one array.
+        Public Property Stats As CFCellStatsType()
+            Get
+                Return Periods
+            End Get
+            Set(ByVal value As CFCellStatsType())
+                Periods = value
+            End Set
+        End Property
+        Public Property Items As CFCellStatsType()
+            Get
+                Return Periods
+            End Get
+            Set(ByVal value As CFCellStatsType())
+                Periods = value
+            End Set
+        End Property
+        Public Property Levels As CFCellStatsType()
+            Get
+                Return Periods
+            End Get
+            Set(ByVal value As CFCellStatsType())
+                Periods = value
+            End Set
+        End Property
+        Public Property Values As CFCellStatsType()
+            Get
+                Return Periods
+            End Get
+            Set(ByVal value As CFCellStatsType())
+                Periods = value
+            End Set
+        End Property
         Public Summary As CFSummaryType
         Public Miss As CFMissingType
-        Public Plot() As CFPlotPosType
+        ' The period plot's point of each period is the sequence's mean in that period.
+        Public ReadOnly Property Plot As CFPlotPosType()
+            Get
+                If Periods Is Nothing Then Return Nothing
+                Dim points(UBound(Periods)) As CFPlotPosType
+                For i As Integer = 0 To UBound(Periods)
+                    points(i).Pos = Periods(i).Mean
+                Next
+                Return points
+            End Get
+        End Property
     End Structure
 
     ''' <summary>
@@ -34,9 +74,24 @@ Partial Module CurveFit
         Public CrossProduct As Double
         Public CrossTermX As Double
         Public CrossTermY As Double
-        Public SumSqX As Double
-        Public SumSqY As Double
-        Public SumXY As Double
+        ' The interval step reads the sums of squares of the two periods and their cross product
+        ' as SumSqX, SumSqY and SumXY; AccumulateCrossProducts adds them up as CrossTermX,
+        ' CrossTermY and CrossProduct.
+        Public ReadOnly Property SumSqX As Double
+            Get
+                Return CrossTermX
+            End Get
+        End Property
+        Public ReadOnly Property SumSqY As Double
+            Get
+                Return CrossTermY
+            End Get
+        End Property
+        Public ReadOnly Property SumXY As Double
+            Get
+                Return CrossProduct
+            End Get
+        End Property
         Public StdDev As Double
         Public StdError As Double
     End Structure

@@ -179,6 +179,23 @@ Partial Friend NotInheritable Class ReportBuilder8
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         Tags = Records
         Panel = Frm
+        ' BuildReport2 reads the rows into the two sequences and computes the intervals every
+        ' table and plot prints, so it runs first; a message it leaves in Subtitle ends the run.
+        ReDim Cells(2)
+        ReDim Cells(1).Periods(2)
+        ReDim Cells(2).Periods(2)
+        BuildReport2()
+        If Subtitle <> "" Then
+            RichTextHelper.AppendNote(Panel.RichTextBox_Notes, Subtitle)
+            Exit Sub
+        End If
+        ' The rank tests BuildReport3 prints (FirstTest, SecondTest) take the shifted differences
+        ' BuildReport2 leaves in Matrix and Counts: rows 1 and 2 against the upper margin, rows 3
+        ' and 4 against the lower one.
+        BootstrapLimits.InitializeMannWhitney(FirstTest)
+        BootstrapLimits.InitializeMannWhitney(SecondTest)
+        BootstrapLimits.KolmogorovSmirnovTest(1, 2, Matrix, Counts, FirstTest)
+        BootstrapLimits.KolmogorovSmirnovTest(3, 4, Matrix, Counts, SecondTest)
         ConfigureRuler()
         BuildReport()
         BuildTitleSection()
@@ -191,7 +208,6 @@ Partial Friend NotInheritable Class ReportBuilder8
         BuildSumDiffPlot()
         BuildPlotForms()
         WriteReport()
-        BuildReport2()
     End Sub
 End Class
 End Namespace
