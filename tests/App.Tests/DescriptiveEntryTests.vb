@@ -4,6 +4,7 @@ Imports Charting
 ' The descriptive procedures run from the entry PanelFrm.RunProcedure calls (Run(ProcIdNum,
 ' Records, panel)) on a few rows of the data window. Where no file says which panel cell holds
 ' an input (the variable, the rows, the message table), the test sets that field.
+<Collection("Chart defaults")>
 Public Class DescriptiveEntryTests
     Private Shared Function Cells(count As Integer) As PlotData.VariableInfo()
         Dim records(count) As PlotData.VariableInfo
@@ -164,5 +165,46 @@ Public Class DescriptiveEntryTests
             Assert.Equal(StringTable2.GetText(872106), panel.RichTextBox_Notes.Text.Split(New String() {vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries).Last())
         End Using
         Assert.Equal(3, CType(GetField(rb, "Cells"), CurveFit.SectionInfo())(1).Difference.validRowsCount)
+    End Sub
+
+    <Fact>
+    Public Sub TwoByTwoFactorialEffects()
+        ' A = -1, 1, -1, 1 and B = -1, -1, 1, 1 with y = 10, 14, 12, 20: effect of A
+        ' (14 + 20 - 10 - 12) / 2 = 6, of B (12 + 20 - 10 - 14) / 2 = 4, of AB (10 + 20 - 14 - 12) / 2 = 2.
+        ' The run ends with the normal probability plot of the effects, drawn with the chart defaults.
+        ChartMetafileTests.LoadChartDefaults()
+        Dim tb As New ReportTableBuilder()
+        Dim vars(3) As ValueModule.ValueType
+        For i As Integer = 1 To 3
+            vars(i).VarNo = 76 + i
+            vars(i).InternalType = BRAVATRO.Enums._InternalType.Numeric
+        Next
+        SetField(tb, "DataValues", vars)
+        SetField(tb, "StartColumn", 4)
+        SetField(tb, "DefaultMaxLength", 2)
+        SetField(tb, "LayoutIndex", 3)
+        SetField(tb, "LabelIndex", 79)
+        SetField(tb, "ValueCount", 1)
+        SetField(tb, "Chart", Report("Factorial"))
+        SetField(tb, "_labels", Texts(99))
+        SetField(tb, "_rulers", New PlotData.RulerType(10) {})
+        SetField(tb, "ColumnFactors", New StatisticalTypes.FactorType(2) {})
+        SetField(tb, "Factors", New StatisticalTypes.FactorType(1) {})
+        Dim text As String = ""
+        ' The row buffer spans the sheet's columns (SortColumnIndex).
+        Dim columns As Integer = ReportSettings.SortColumnIndex
+        ReportSettings.SortColumnIndex = 100
+        ' The tables name the response by its column label.
+        Dim labels() As String = Tolerances.ColumnLabels
+        Tolerances.ColumnLabels = New String(100) {}
+        Using panel As New BRAVATRO.PanelFrm()
+            text = ReportText(Sub() WithColumn(77, New Double() {-1, 1, -1, 1}, Sub() WithColumn(78, New Double() {-1, -1, 1, 1}, Sub() WithColumn(79, New Double() {10, 14, 12, 20}, Sub() tb.Run(27, Cells(160), panel)))))
+            Assert.Equal("", panel.RichTextBox_Notes.Text)
+        End Using
+        ReportSettings.SortColumnIndex = columns
+        Tolerances.ColumnLabels = labels
+        ' The effects A, B and AB, in the order of their names.
+        Assert.Equal(New String() {"A", "B", "AB"}, CType(GetField(tb, "ColumnNames"), String()).Skip(1).Take(3).ToArray())
+        Assert.Equal(New Double() {6, 4, 2}, CType(GetField(tb, "InputValues"), Double()).Skip(1).ToArray())
     End Sub
 End Class
