@@ -207,4 +207,33 @@ Public Class DescriptiveEntryTests
         Assert.Equal(New String() {"A", "B", "AB"}, CType(GetField(tb, "ColumnNames"), String()).Skip(1).Take(3).ToArray())
         Assert.Equal(New Double() {6, 4, 2}, CType(GetField(tb, "InputValues"), Double()).Skip(1).ToArray())
     End Sub
+
+    <Fact>
+    Public Sub KMeansSplitsTwoSeparateGroups()
+        ' Values 0, 1, 2 and 10, 11, 12 in two clusters: {0, 1, 2} and {10, 11, 12}. The within
+        ' sum of squares 2 + 2 = 4 against the total 36+25+16+16+25+36 = 154 (about the mean 6) is 400 / 154
+        ' percent; the scaling by the standard deviation cancels in the ratio.
+        Dim km As New DataAnalyzer()
+        Dim vars(1) As ValueModule.ValueType
+        vars(1).VarNo = 80
+        vars(1).InternalType = BRAVATRO.Enums._InternalType.Numeric
+        SetField(km, "ValueItems", vars)
+        SetField(km, "VariableTotal", 1)
+        SetField(km, "CaseTotal", 1)
+        SetField(km, "StartCase", 1)
+        SetField(km, "EndCase", 6)
+        SetField(km, "LabelCapacity", 100)
+        SetField(km, "Limit", 2)
+        SetField(km, "MinCases", 2)
+        SetField(km, "ItemsPerPage", 1)
+        SetField(km, "_messages", Texts(99))
+        Using panel As New BRAVATRO.PanelFrm()
+            ReportText(Sub() WithColumn(80, New Double() {0, 1, 2, 10, 11, 12}, Sub() km.Run(8, Cells(160), panel)))
+        End Using
+        Assert.Equal(400 / 154.0, CType(GetField(km, "PartialSums"), Double())(1), 9)
+        Dim cases = CType(GetField(km, "_records"), CrossTabModule.Segment())
+        Assert.Equal(cases(1).PrimaryCluster, cases(3).PrimaryCluster)
+        Assert.Equal(cases(4).PrimaryCluster, cases(6).PrimaryCluster)
+        Assert.NotEqual(cases(1).PrimaryCluster, cases(4).PrimaryCluster)
+    End Sub
 End Class
