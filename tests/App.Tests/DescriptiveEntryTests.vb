@@ -236,4 +236,33 @@ Public Class DescriptiveEntryTests
         Assert.Equal(cases(4).PrimaryCluster, cases(6).PrimaryCluster)
         Assert.NotEqual(cases(1).PrimaryCluster, cases(4).PrimaryCluster)
     End Sub
+
+    <Fact>
+    Public Sub XbarChartLimitsOfThreeSubgroups()
+        ' Subgroups (rows) (1, 2, 3), (2, 4, 6), (3, 3, 6): means 2, 4, 4 and ranges 2, 4, 3, so
+        ' x-double-bar 10/3 and R-bar 3; with A2 = 1.023 for n = 3 the upper limit is
+        ' 10/3 + 1.023 * 3.
+        Dim xbar As New ReportBuilder13()
+        Dim p As New ChartDataModule.QCXbarParmsType
+        p.InputType = 1 : p.NumVars = 3 : p.RowStop = 3 : p.PrimaryMult = 3 : p.PrimaryFlag = 1
+        Dim columns(3) As ValueModule.ValueType
+        For c As Integer = 1 To 3
+            columns(c).VarNo = 80 + c
+            columns(c).InternalType = BRAVATRO.Enums._InternalType.Numeric
+        Next
+        SetField(xbar, "_chartParams", p)
+        SetField(xbar, "_valueItems", columns)
+        SetField(xbar, "_focusIndex", 3)
+        SetField(xbar, "_dataStart", 100)
+        SetField(xbar, "_columnLabels", Texts(200))
+        SetField(xbar, "_passMode", 1)
+        ' Sigma estimated from the mean range (column 1 of the sigma estimates).
+        SetField(xbar, "_limitMode", 1)
+        Using panel As New BRAVATRO.PanelFrm()
+            WithColumn(81, New Double() {1, 2, 3}, Sub() WithColumn(82, New Double() {2, 4, 3}, Sub() WithColumn(83, New Double() {3, 6, 6}, Sub() xbar.Run(330, Cells(250), panel))))
+        End Using
+        Dim first = CType(GetField(xbar, "_bars"), ChartDataModule.Xbartype())(1)
+        Assert.Equal(10 / 3.0 + 1.023 * 3, first.XPriLimits.Upper, 2)
+        Assert.Equal(10 / 3.0 - 1.023 * 3, first.XPriLimits.Lower, 2)
+    End Sub
 End Class
