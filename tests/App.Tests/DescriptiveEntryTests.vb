@@ -265,4 +265,27 @@ Public Class DescriptiveEntryTests
         Assert.Equal(10 / 3.0 + 1.023 * 3, first.XPriLimits.Upper, 2)
         Assert.Equal(10 / 3.0 - 1.023 * 3, first.XPriLimits.Lower, 2)
     End Sub
+
+    <Fact>
+    Public Sub RunsAboutTheMedianGiveTheHandZ()
+        ' 1, 5, 2, 6, 3, 7 about the median 4: below, above, below, above, below, above, six runs
+        ' of groups of 3 and 3. Expected runs 4 and variance 1.2, so z = (6 - 4) / Sqrt(1.2).
+        Dim rs As New DescriptiveStats()
+        SetField(rs, "_passCount", 1)
+        SetField(rs, "_varNumbers", New Integer() {0, 71})
+        SetField(rs, "_sampleCount", 6)
+        SetField(rs, "_currentItem", New ProbabilityCalculator.ChartInput With {.Mode = ProbabilityCalculator.ComputeMode.Labelled, .CutStyle = ProbabilityCalculator.StatisticKind.Median, .GroupSizes = New Double(2) {}})
+        Dim items(6) As ProbabilityCalculator.DistributionState
+        items(2).Selected = True
+        SetField(rs, "_items", items)
+        SetField(rs, "_rulers", New PlotData.RulerType(10) {})
+        SetField(rs, "_heType", Report("Runs test"))
+        SetField(rs, "_columnWidths", New Integer(4) {})
+        Using panel As New BRAVATRO.PanelFrm()
+            ReportText(Sub() WithColumn(71, New Double() {1, 5, 2, 6, 3, 7}, Sub() rs.Run(334, Cells(160), panel)))
+        End Using
+        items = CType(GetField(rs, "_items"), ProbabilityCalculator.DistributionState())
+        Assert.Equal(6.0, items(2).Runs)
+        Assert.Equal(2 / Math.Sqrt(1.2), items(2).Z, 9)
+    End Sub
 End Class

@@ -107,8 +107,24 @@ Partial Module ProbabilityCalculator
         Public ModeValue As Double
         Public CutOrMedian As Double
         Public Runs() As Double
-        Public NumVars As Integer
-        Public Break() As Double
+        ' AnalyzeColumn cuts the values into two groups (NumVars of them, the CategoryCount Compute reads).
+        Public Property NumVars As Integer
+            Get
+                Return CategoryCount
+            End Get
+            Set(ByVal value As Integer)
+                CategoryCount = value
+            End Set
+        End Property
+        ' The sizes of the two groups about the cut (Break), which Compute reads as Counts.
+        Public Property Break As Double()
+            Get
+                Return Counts
+            End Get
+            Set(ByVal value As Double())
+                Counts = value
+            End Set
+        End Property
         Public CutStyle As StatisticKind
         Public CutValue As Double
         Public CustomCut As Double
@@ -116,8 +132,24 @@ Partial Module ProbabilityCalculator
         Public CutEqualBin As Alignment
         Public CutTies As Integer
         Public CutSkipped As Integer
-        Public CutCount As Integer
-        Public ChooseCutBins() As Integer
+        ' The values placed about the cut (CutCount), the sequence length Compute reads as RowCount.
+        Public Property CutCount As Integer
+            Get
+                Return RowCount
+            End Get
+            Set(ByVal value As Integer)
+                RowCount = value
+            End Set
+        End Property
+        ' The group of each placed value (ChooseCutBins), the sequence Compute reads as Sequence.
+        Public Property ChooseCutBins As Integer()
+            Get
+                Return Sequence
+            End Get
+            Set(ByVal value As Integer())
+                Sequence = value
+            End Set
+        End Property
         Public TiedRuns As Alignment
         Public RunTies As Integer
         Public RunSkipped As Integer
