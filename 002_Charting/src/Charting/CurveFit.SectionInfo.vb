@@ -47,7 +47,13 @@ Partial Module CurveFit
                 Periods = value
             End Set
         End Property
-        Public Summary As CFSummaryType
+        ' The footnotes give each sequence's size as Summary.Count (or Summary.Total) where the
+        ' interval table's footnote writes Total.validRowsCount for the same field.
+        Public ReadOnly Property Summary As CFSummaryType
+            Get
+                Return New CFSummaryType With {.Count = Total.validRowsCount, .Total = Total.validRowsCount}
+            End Get
+        End Property
         Public Miss As CFMissingType
         ' The period plot's point of each period is the sequence's mean in that period.
         Public ReadOnly Property Plot As CFPlotPosType()
