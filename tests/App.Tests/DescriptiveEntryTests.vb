@@ -52,8 +52,8 @@ Public Class DescriptiveEntryTests
         Return he
     End Function
 
-    ' Runs the action with a fresh output window as the report's target and gives back its text.
-    Private Shared Function ReportText(run As Action) As String
+    ' Runs the action with a fresh output window as the report's target.
+    Private Shared Sub WithOutputWindow(run As Action)
         Dim frm As New BRAVATRO.OutputFrm(DpiScaler.SizeMode.Normal, 1)
         frm.StartOutputFrm()
         Dim previous As BRAVATRO.OutputFrm = ReportSettings.EditorHost
@@ -62,12 +62,11 @@ Public Class DescriptiveEntryTests
         ReportSettings.LayoutSettings.CurrentCount = 0
         Try
             run()
-            Return frm.textControl1.Text
         Finally
             ReportSettings.EditorHost = previous
             frm.Dispose()
         End Try
-    End Function
+    End Sub
 
     <Fact>
     Public Sub OneColumnGivesTheHandMeanAndStandardDeviation()
@@ -113,7 +112,7 @@ Public Class DescriptiveEntryTests
         SetField(rs, "_heType", Report("Runs test"))
         SetField(rs, "_columnWidths", New Integer(4) {})
         Using panel As New BRAVATRO.PanelFrm()
-            ReportText(Sub() WithColumn(71, values, Sub() rs.Run(334, Cells(160), panel)))
+            WithOutputWindow(Sub() WithColumn(71, values, Sub() rs.Run(334, Cells(160), panel)))
         End Using
         items = CType(GetField(rs, "_items"), ProbabilityCalculator.DistributionState())
         Assert.Equal(3.0, items(2).Runs)
@@ -190,19 +189,21 @@ Public Class DescriptiveEntryTests
         SetField(tb, "_rulers", New PlotData.RulerType(10) {})
         SetField(tb, "ColumnFactors", New StatisticalTypes.FactorType(2) {})
         SetField(tb, "Factors", New StatisticalTypes.FactorType(1) {})
-        Dim text As String = ""
         ' The row buffer spans the sheet's columns (SortColumnIndex).
         Dim columns As Integer = ReportSettings.SortColumnIndex
         ReportSettings.SortColumnIndex = 100
         ' The tables name the response by its column label.
         Dim labels() As String = Tolerances.ColumnLabels
         Tolerances.ColumnLabels = New String(100) {}
-        Using panel As New BRAVATRO.PanelFrm()
-            text = ReportText(Sub() WithColumn(77, New Double() {-1, 1, -1, 1}, Sub() WithColumn(78, New Double() {-1, -1, 1, 1}, Sub() WithColumn(79, New Double() {10, 14, 12, 20}, Sub() tb.Run(27, Cells(160), panel)))))
-            Assert.Equal("", panel.RichTextBox_Notes.Text)
-        End Using
-        ReportSettings.SortColumnIndex = columns
-        Tolerances.ColumnLabels = labels
+        Try
+            Using panel As New BRAVATRO.PanelFrm()
+                WithOutputWindow(Sub() WithColumn(77, New Double() {-1, 1, -1, 1}, Sub() WithColumn(78, New Double() {-1, -1, 1, 1}, Sub() WithColumn(79, New Double() {10, 14, 12, 20}, Sub() tb.Run(27, Cells(160), panel)))))
+                Assert.Equal("", panel.RichTextBox_Notes.Text)
+            End Using
+        Finally
+            ReportSettings.SortColumnIndex = columns
+            Tolerances.ColumnLabels = labels
+        End Try
         ' The effects A, B and AB, in the order of their names.
         Assert.Equal(New String() {"A", "B", "AB"}, CType(GetField(tb, "ColumnNames"), String()).Skip(1).Take(3).ToArray())
         Assert.Equal(New Double() {6, 4, 2}, CType(GetField(tb, "InputValues"), Double()).Skip(1).ToArray())
@@ -228,7 +229,7 @@ Public Class DescriptiveEntryTests
         SetField(km, "ItemsPerPage", 1)
         SetField(km, "_messages", Texts(99))
         Using panel As New BRAVATRO.PanelFrm()
-            ReportText(Sub() WithColumn(80, New Double() {0, 1, 2, 10, 11, 12}, Sub() km.Run(8, Cells(160), panel)))
+            WithOutputWindow(Sub() WithColumn(80, New Double() {0, 1, 2, 10, 11, 12}, Sub() km.Run(8, Cells(160), panel)))
         End Using
         Assert.Equal(400 / 154.0, CType(GetField(km, "PartialSums"), Double())(1), 9)
         Dim cases = CType(GetField(km, "_records"), CrossTabModule.Segment())
@@ -282,7 +283,7 @@ Public Class DescriptiveEntryTests
         SetField(rs, "_heType", Report("Runs test"))
         SetField(rs, "_columnWidths", New Integer(4) {})
         Using panel As New BRAVATRO.PanelFrm()
-            ReportText(Sub() WithColumn(71, New Double() {1, 5, 2, 6, 3, 7}, Sub() rs.Run(334, Cells(160), panel)))
+            WithOutputWindow(Sub() WithColumn(71, New Double() {1, 5, 2, 6, 3, 7}, Sub() rs.Run(334, Cells(160), panel)))
         End Using
         items = CType(GetField(rs, "_items"), ProbabilityCalculator.DistributionState())
         Assert.Equal(6.0, items(2).Runs)
