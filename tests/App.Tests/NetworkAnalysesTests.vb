@@ -1,8 +1,8 @@
 Imports System.Reflection
 Imports Charting
 
-' The network analyses read their arcs from the data (the panel layout of these procedures is not
-' in the files), so the tests give the solver steps their arcs directly and run them.
+' The network analyses run from their entries on arcs in the data window. No file says which
+' panel cells name the node, size and supply columns or the two end nodes, so the tests set them.
 Public Class NetworkAnalysesTests
     Private Shared Sub SetField(target As Object, name As String, value As Object)
         target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(target, value)
@@ -12,10 +12,6 @@ Public Class NetworkAnalysesTests
         Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
     End Function
 
-    Private Shared Sub RunStep(target As Object, name As String)
-        target.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, Nothing)
-    End Sub
-
     Private Shared Function Arc(fromNode As Integer, toNode As Integer, size As Double) As Network.Arc
         Return New Network.Arc With {.FromNode = fromNode, .ToNode = toNode, .StartNode = fromNode, .EndNode = toNode, .Capacity = size, .Distance = size}
     End Function
@@ -23,16 +19,70 @@ Public Class NetworkAnalysesTests
     ' Source 1, sink 4: 1-2 (3), 1-3 (2), 2-3 (1), 2-4 (2), 3-4 (3).
     Private Shared ReadOnly Arcs As Network.Arc() = {Nothing, Arc(1, 2, 3), Arc(1, 3, 2), Arc(2, 3, 1), Arc(2, 4, 2), Arc(3, 4, 3)}
 
+    ' The arcs as data rows: the end node, the start node and the size in sheet columns 60, 61
+    ' and 62. The node columns are dates (nodes 1 to 4 are 1 to 4 March 2024, ranked by date): a
+    ' number or text column is ranked by a function named by hidden string 291663.
+    Private Shared Function Node(n As Integer) As String
+        Return "2024-03-0" & n
+    End Function
+
+    Private Shared Function NodeColumn(varNo As Integer) As StatisticalTypes.FactorType
+        Dim f As New StatisticalTypes.FactorType
+        f.Var.VarNo = varNo : f.Var.DataType = ValueModule.DataKind.Date2
+        Return f
+    End Function
+
+    ' The report heading (no file sets the title of these reports).
+    Private Shared Function Heading(title As String) As PlotData.HeType
+        Dim he As New PlotData.HeType
+        he.PageTitle.Title = title : he.FirstTopTitle = 1
+        Return he
+    End Function
+
+    Private Shared Sub RunOnArcs(run As Action, sizes() As Double)
+        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
+        Dim columns As Integer = ReportSettings.SortColumnIndex
+        ReportSettings.SortColumnIndex = 100
+        ReportSettings.LayoutSettings.MaxCount = 100
+        Dim frm As New BRAVATRO.OutputFrm(DpiScaler.SizeMode.Normal, 1)
+        frm.StartOutputFrm()
+        Dim previous As BRAVATRO.OutputFrm = ReportSettings.EditorHost
+        ReportSettings.EditorHost = frm
+        Try
+            For r As Integer = 1 To 5
+                ExportHelpers.SetCellValueSafe(sheet, r, 60, Node(Arcs(r).ToNode))
+                ExportHelpers.SetCellValueSafe(sheet, r, 61, Node(Arcs(r).FromNode))
+                ExportHelpers.SetCellValueSafe(sheet, r, 62, sizes(r))
+            Next
+            run()
+        Finally
+            ReportSettings.SortColumnIndex = columns
+            ReportSettings.EditorHost = previous
+            frm.Dispose()
+            For r As Integer = 1 To 5
+                For c As Integer = 60 To 62
+                    ExportHelpers.SetCellValueSafe(sheet, r, c, "")
+                Next
+            Next
+        End Try
+    End Sub
+
     <Fact>
     Public Sub MaximumFlowOfFourNodesIsTheMinimumCut()
         ' Every cut between 1 and 4 ({1}, {1,2}, {1,2,3}) carries 5.
         Dim model As New BRAVATRO.MaxFlowCode()
-        SetField(model, "OptimalArcs", Arcs)
-        SetField(model, "JCount", 5)
-        SetField(model, "NoOfRows", New Integer() {0, 4, 0})
+        SetField(model, "List", New StatisticalTypes.FactorType() {Nothing, NodeColumn(60), NodeColumn(61)})
+        SetField(model, "Nodes", New StatisticalTypes.FactorType() {Nothing, NodeColumn(62)})
+        SetField(model, "NoVars", 2)
+        SetField(model, "Arcs", 5)
         SetField(model, "FromNode", 1)
         SetField(model, "ToNode", 4)
-        RunStep(model, "DataSolver")
+        SetField(model, "Section2", Heading("Maximum flow"))
+        RunOnArcs(Sub()
+                      Using panel As New BRAVATRO.PanelFrm()
+                          model.Run(368, New PlotData.VariableInfo(10) {}, panel)
+                      End Using
+                  End Sub, New Double() {0, 3, 2, 1, 2, 3})
         Assert.Equal(5.0, CDbl(GetField(model, "Objective")), 6)
         Dim flows = CType(GetField(model, "OptSolution"), Double())
         Assert.Equal(5.0, flows(4) + flows(5), 6)
@@ -42,44 +92,78 @@ Public Class NetworkAnalysesTests
     Public Sub ShortestRouteOfFourNodesGoesThroughTheCheapLegs()
         ' With the sizes as lengths 1-2-4 and 1-3-4 are 5 long and 1-2-3-4 is 7.
         Dim route As New BRAVATRO.ShortestRouteCode()
-        SetField(route, "BigMatrix", Arcs)
-        SetField(route, "counter", 5)
-        SetField(route, "Repeats", New Integer() {0, 4, 0})
+        SetField(route, "TopFac", New StatisticalTypes.FactorType() {Nothing, NodeColumn(61), NodeColumn(60)})
+        SetField(route, "AllFactors", New StatisticalTypes.FactorType() {Nothing, NodeColumn(62)})
+        SetField(route, "IFac", 2)
+        SetField(route, "EndRes", 5)
         SetField(route, "StartNode", 1)
         SetField(route, "EndNode", 4)
-        RunStep(route, "SolveLinearProgram")
+        SetField(route, "Section2", Heading("Shortest route"))
+        RunOnArcs(Sub()
+                      Using panel As New BRAVATRO.PanelFrm()
+                          route.Run(367, New PlotData.VariableInfo(10) {}, panel)
+                      End Using
+                  End Sub, New Double() {0, 3, 2, 1, 2, 3})
         Assert.Equal(5.0, CDbl(GetField(route, "OptimalValue")), 6)
     End Sub
 
     <Fact>
     Public Sub TransshipmentShipsAlongTheCheapestChain()
-        ' Node 1 supplies 3 and node 4 takes 3; costs 1-2 (1), 1-3 (4), 2-3 (1), 2-4 (5), 3-4 (1):
-        ' 1-2-3-4 costs 3 a unit, so 9 in all.
-        Dim costs() As Double = {0, 1, 4, 1, 5, 1}
-        Dim shipArcs(5) As Network.Arc
-        For i As Integer = 1 To 5
-            shipArcs(i) = New Network.Arc With {.FromObs = Arcs(i).FromNode, .ToObs = Arcs(i).ToNode, .Cost = costs(i)}
-        Next
+        ' Node 1 supplies 3 and node 4 takes 3 (the supply table in columns 63 and 64); costs 1-2
+        ' (1), 1-3 (4), 2-3 (1), 2-4 (5), 3-4 (1): 1-2-3-4 costs 3 a unit, so 9 in all.
         Dim model As New BRAVATRO.TransshipmentCode()
-        SetField(model, "Arcs", shipArcs)
-        SetField(model, "NArcs", 5)
-        SetField(model, "NT", New Integer() {0, 4, 0})
-        SetField(model, "RHS", New Double() {0, 3, 0, 0, -3})
-        RunStep(model, "Solve")
+        SetField(model, "Factors", New StatisticalTypes.FactorType() {Nothing, NodeColumn(61), NodeColumn(60)})
+        SetField(model, "NFactor", 2)
+        SetField(model, "KVarCost", 62)
+        SetField(model, "KVarFrom", 63)
+        SetField(model, "KVarCap", 64)
+        SetField(model, "Section2", Heading("Transshipment"))
+        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
+        Try
+            ExportHelpers.SetCellValueSafe(sheet, 1, 63, Node(1)) : ExportHelpers.SetCellValueSafe(sheet, 1, 64, 3)
+            ExportHelpers.SetCellValueSafe(sheet, 2, 63, Node(4)) : ExportHelpers.SetCellValueSafe(sheet, 2, 64, -3)
+            RunOnArcs(Sub()
+                          Using panel As New BRAVATRO.PanelFrm()
+                              model.Run(380, New PlotData.VariableInfo(10) {}, panel)
+                          End Using
+                      End Sub, New Double() {0, 1, 4, 1, 5, 1})
+        Finally
+            For r As Integer = 1 To 2
+                ExportHelpers.SetCellValueSafe(sheet, r, 63, "") : ExportHelpers.SetCellValueSafe(sheet, r, 64, "")
+            Next
+        End Try
         Assert.Equal(9.0, CDbl(GetField(model, "OptimalValue")), 6)
     End Sub
 
     <Fact>
     Public Sub GrubbsStatisticOfTheLargestValue()
-        ' {2, 3, 3, 4, 10}: mean 4.4, sum of squares 41.2, s = Sqrt(10.3); G = 5.6 / s for value 10.
+        ' {2, 3, 3, 4, 10} in one variable (sheet column 60; no file says which panel cell names
+        ' it): mean 4.4, sum of squares 41.2, s = Sqrt(10.3); G = 5.6 / s for value 10 (row 5).
         Dim tests As New BRAVATRO.OutlierTests()
-        Dim x() As Double = {0, 2, 3, 3, 4, 10}
-        Dim value, g, p As Double
-        Dim index As Integer
-        tests.GrubbsCalc(0, 5, x, value, g, p, index)
-        Assert.Equal(5.6 / Math.Sqrt(10.3), g, 9)
-        Assert.Equal(5, index)
-        Assert.Equal(10.0, value)
-        Assert.InRange(p, 0.0, 0.05)
+        SetField(tests, "numVars", 1)
+        SetField(tests, "varNumbers", New Integer() {0, 60})
+        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
+        Dim x() As Double = {2, 3, 3, 4, 10}
+        Dim columns As Integer = ReportSettings.SortColumnIndex
+        ReportSettings.SortColumnIndex = 100
+        Try
+            For r As Integer = 1 To 5
+                ExportHelpers.SetCellValueSafe(sheet, r, 60, x(r - 1))
+            Next
+            Using panel As New BRAVATRO.PanelFrm()
+                tests.Run(311, New PlotData.VariableInfo(10) {}, panel)
+            End Using
+        Finally
+            ReportSettings.SortColumnIndex = columns
+            For r As Integer = 1 To 5
+                ExportHelpers.SetCellValueSafe(sheet, r, 60, "")
+            Next
+        End Try
+        Dim result = CType(GetField(tests, "resultTable"), Double(,))
+        Dim p = CType(GetField(tests, "probabilities"), Double())
+        Assert.Equal(10.0, result(1, 1))
+        Assert.Equal(5.6 / Math.Sqrt(10.3), result(1, 2), 9)
+        Assert.Equal(5.0, result(1, 3))
+        Assert.InRange(p(1), 0.0, 0.05)
     End Sub
 End Class

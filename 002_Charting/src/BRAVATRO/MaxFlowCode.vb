@@ -561,7 +561,13 @@ Public NotInheritable Class MaxFlowCode
     Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         FieldTable = Records
         Form1 = Frm
+        ReDim RulerStops(2)
         CheckData()
+        ' Too few usable rows or nodes end the run with CheckData's message.
+        If Len(ErrorMessage) > 0 Then
+            RichTextHelper.AppendNote(Form1.RichTextBox_Notes, ErrorMessage)
+            Exit Sub
+        End If
         DataSolver()
         Outputs()
         Outputs2()

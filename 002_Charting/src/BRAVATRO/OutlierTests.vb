@@ -513,7 +513,7 @@ Public NotInheritable Class OutlierTests
     ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
     ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold.
     ''' The values are collected by the group variable when one is chosen, else each variable is
-    ''' its own group.
+    ''' its own group; then each group gets Grubbs' test.
     ''' </summary>
     Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         FieldTable = Records
@@ -523,6 +523,20 @@ Public NotInheritable Class OutlierTests
         Else
             CollectByVariable()
         End If
+        ' Grubbs' test in each group: the suspected value, G and the index of the value within
+        ' its group in row g of resultTable, the p-value in probabilities(g).
+        resultCount = outlierData.NumGroups
+        ReDim resultTable(resultCount, 3), probabilities(resultCount)
+        For g As Integer = 1 To resultCount
+            Dim n As Integer = 0
+            ReDim dataValues(outlierData.NObs)
+            For i As Integer = 1 To outlierData.NObs
+                If outlierData.GroupIndexes(i) = g Then n = n + 1 : dataValues(n) = outlierData.Values2(i)
+            Next
+            Dim index As Integer
+            GrubbsCalc(hypothesisType, n, dataValues, resultTable(g, 1), resultTable(g, 2), probabilities(g), index)
+            resultTable(g, 3) = index
+        Next
     End Sub
 End Class
 End Namespace

@@ -542,7 +542,13 @@ Public NotInheritable Class ShortestRouteCode
     Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         FieldTable = Records
         Pan = Frm
+        ReDim RulerStops(2)
         CalcMain()
+        ' Too few usable rows or nodes end the run with CalcMain's message.
+        If Len(ErrorMessage) > 0 Then
+            Charting.RichTextHelper.AppendNote(Pan.RichTextBox_Notes, ErrorMessage)
+            Exit Sub
+        End If
         SolveLinearProgram()
         PrintRouteReport()
         PrintArcReport()

@@ -548,7 +548,13 @@ Namespace BRAVATRO
         Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
             FieldTable = Records
             PanelFrm = Frm
+            ReDim RulerStops(2)
             ReadData()
+            ' Too few arcs or locations, or no supply or no demand, end the run with the message.
+            If Len(ErrorMessage) > 0 Then
+                RichTextHelper.AppendNote(PanelFrm.RichTextBox_Notes, ErrorMessage)
+                Exit Sub
+            End If
             Solve()
             PrintNodeSummary()
             PrintFlows()
