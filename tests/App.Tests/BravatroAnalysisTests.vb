@@ -166,28 +166,59 @@ Public Class BravatroAnalysisTests
     End Sub
 
     <Fact>
-    Public Sub DescriptiveTableSplitsIntoOneTablePerLayer()
-        ' Two groups (rows) by two variables (columns) with two statistics (layers) stacked as
-        ' row (group - 1) * 2 + statistic; one table per statistic keeps groups by variables.
-        Dim d As ResultTypes.TableData
-        d.Allocate(2, 2, 2)
-        For row = 1 To 4
-            For col = 1 To 2
-                d.Cells(row, col).Text = row & "," & col
+    Public Sub DescriptiveTableHoldsTheMeanOfEachVariable()
+        ' Variables 60 and 61 over rows 1 to 4 (one variable group), the mean (statistic 4) as the
+        ' one row: (1 + 3 + 5 + 7) / 4 = 4 and (2 + 2 + 4 + 12) / 4 = 5. The panel cells put the
+        ' statistics on the rows (107) and the variables on the columns (106), no grouping
+        ' variables (2, 7). No file reads the statistics, variables or rows from the panel, so
+        ' they are set here.
+        Dim tables As New BRAVATRO.DescTables11()
+        Dim ptt As ResultTypes.PanelData
+        ptt.GroupCount = 1
+        ptt.GroupOrder = New Integer() {0, 4}
+        ptt.IncludeStats = New Integer(24) {}
+        ptt.IncludeStats(4) = -1
+        ptt.GroupNames = New String(24) {}
+        ptt.GroupNames(4) = "Mean"
+        Dim formats(24) As String
+        formats(4) = "0.000"
+        Dim variables(2) As StatisticalTypes.FactorType
+        variables(1).VarName = "A" : variables(1).Var.VarNo = 60
+        variables(2).VarName = "B" : variables(2).Var.VarNo = 61
+        SetField(tables, "ptt", ptt) : SetField(tables, "NGroups", 1) : SetField(tables, "BoxColName", formats)
+        SetField(tables, "spfctr", variables) : SetField(tables, "nFactors", 2)
+        SetField(tables, "brk", New PlotData.BreakParmType(1) {})
+        SetField(tables, "vargrp", New Integer() {0, 1, 1, 1, 1})
+        SetField(tables, "NRows", 4) : SetField(tables, "FirstRow", 1) : SetField(tables, "LastRow", 4)
+        SetField(tables, "he", Report("Descriptive tables"))
+        Dim records = Cells(200)
+        records(106).Values(0) = BRAVATRO.Enums._ItemLoc.Column
+        records(107).Values(0) = BRAVATRO.Enums._ItemLoc.Row
+        records(75).Values(0) = "60-61"
+        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
+        Dim a() As Double = {1, 3, 5, 7}, b() As Double = {2, 2, 4, 12}
+        Dim columns As Integer = ReportSettings.SortColumnIndex
+        ReportSettings.SortColumnIndex = 100
+        ' The panel's list texts (the statistics list of cell 129 is empty here).
+        Dim lists() As String = ReportSettings.ColumnHeaders
+        ReportSettings.ColumnHeaders = New String() {""}
+        Dim text As String
+        Try
+            For r As Integer = 1 To 4
+                ExportHelpers.SetCellValueSafe(sheet, r, 60, a(r - 1))
+                ExportHelpers.SetCellValueSafe(sheet, r, 61, b(r - 1))
             Next
-        Next
-        Dim e As ResultTypes.ReportOptions
-        e.NoteContents = BRAVATRO.Enums._TableContents.Stats
-        e.TitleContents = BRAVATRO.Enums._TableContents.Group1
-        e.LabelContents = BRAVATRO.Enums._TableContents.Data
-        e.ValueLocation = BRAVATRO.Enums._ItemLoc.Row
-        e.LabelLocation = BRAVATRO.Enums._ItemLoc.Column
-        e.TitleLocation = BRAVATRO.Enums._ItemLoc.Table
-        Dim split = GetType(BRAVATRO.DescTables11).GetMethod("SplitTablesByGroup", BindingFlags.NonPublic Or BindingFlags.Instance)
-        Dim tables = CType(split.Invoke(New BRAVATRO.DescTables11(), New Object() {d, e}), ResultTypes.TableCollection)
-        Assert.Equal(2, tables.Count)
-        ' The second statistic of group 2, variable 1 is stacked row 4.
-        Assert.Equal("4,1", tables.Tables(2).Cells(2, 1).Text)
-        Assert.Equal("1,2", tables.Tables(1).Cells(1, 2).Text)
+            text = ReportText(Sub(panel) tables.Run(393, records, panel))
+        Finally
+            ReportSettings.SortColumnIndex = columns
+            ReportSettings.ColumnHeaders = lists
+            For r As Integer = 1 To 4
+                ExportHelpers.SetCellValueSafe(sheet, r, 60, "")
+                ExportHelpers.SetCellValueSafe(sheet, r, 61, "")
+            Next
+        End Try
+        ' The one table's row: the statistic, then the variables' cells (the separators are
+        ' the printer's hidden strings).
+        Assert.Contains("Mean" & StringTable2.GetText(509393) & "4.000" & StringTable2.GetText(171779) & "5.000", text)
     End Sub
 End Class

@@ -1406,13 +1406,20 @@ Partial Public NotInheritable Class DescTables11
 
     ''' <summary>
     ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
-    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold.
-    ''' The steps that build this procedure's input for the parts below are not in the files, so
-    ''' after taking its inputs it starts nothing, like an id with no case.
+    ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold:
+    ''' the table layout the panel's cells choose (as the panel's display reads it), the ranges of
+    ''' the variables, then one table of statistics by variables, with its plots, per variable
+    ''' group of the data rows (vargrp).
     ''' </summary>
     Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         varTable = Records
         panel = Frm
+        Dim options As Charting.ResultTypes.ReportOptions
+        Charting.TableLayout.ResolveTableContents(CType(ProcIdNum, Enums.ParamKind), varTable, options)
+        ComputeFactorRanges(nFactors, 0, spfctr, panel)
+        For group As Integer = 1 To vargrp.Max()
+            BoxPlotOneFactor(group, options)
+        Next
     End Sub
 End Class
 End Namespace
