@@ -70,13 +70,15 @@ Public Class BravatroAnalysisTests
         ReportSettings.LayoutSettings.MaxCount = 100
         ' A new document: its first heading starts a page with the report title.
         ReportSettings.LayoutSettings.CurrentCount = 0
-        Using panel As New BRAVATRO.PanelFrm()
-            run(panel)
-        End Using
-        Dim text = frm.textControl1.Text
-        ReportSettings.EditorHost = previous
-        frm.Dispose()
-        Return text
+        Try
+            Using panel As New BRAVATRO.PanelFrm()
+                run(panel)
+            End Using
+            Return frm.textControl1.Text
+        Finally
+            ReportSettings.EditorHost = previous
+            frm.Dispose()
+        End Try
     End Function
 
     <Fact>
@@ -145,12 +147,41 @@ Public Class BravatroAnalysisTests
 
     <Fact>
     Public Sub ArimaAutocorrelationsAndLjungBox()
+        ' The series 1 to 5 in sheet column 60 with the mean-only model (no AR, MA or differencing
+        ' terms; the mean is taken out): its residuals are the series about its mean 3. No file
+        ' reads the series, the orders or the search settings from the panel, so they are set here.
         Dim arima As New BRAVATRO.ARIMA11()
-        SetField(arima, "InputSeries", Series) : SetField(arima, "MeanAccumulator", 3.0) : SetField(arima, "DataLength", 5)
-        RunSteps(arima, "ComputeAutocorrelations")
-        Dim r = CType(GetField(arima, "LagWeights"), Double())
+        Dim column(1) As ValueModule.ValueType
+        column(1).VarNo = 60 : column(1).InternalType = BRAVATRO.Enums._InternalType.Numeric
+        SetField(arima, "ValueList", column) : SetField(arima, "ValueColumnIndex", 60)
+        SetField(arima, "DataLength", 5) : SetField(arima, "DifferenceCounter", 1)
+        SetField(arima, "GridSize", 20) : SetField(arima, "ResidualScale", 0.0001)
+        SetField(arima, "WeightSum", 0.05) : SetField(arima, "PaddingLength", 2)
+        SetField(arima, "Document", Report("ARIMA"))
+        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
+        Dim columns As Integer = ReportSettings.SortColumnIndex
+        ReportSettings.SortColumnIndex = 100
+        Try
+            For r As Integer = 1 To 5
+                ExportHelpers.SetCellValueSafe(sheet, r, 60, Series(r))
+            Next
+            ' The plots of the series and of the autocorrelations are drawn with the chart defaults.
+            ' The report then takes in the series plot, whose metafile libgdiplus leaves empty (0
+            ' bytes), and reading it back fails here (GDI+ out of memory): the run ends there.
+            ChartMetafileTests.LoadChartDefaults()
+            Try
+                ReportText(Sub(panel) arima.Run(39, Cells(60), panel))
+            Catch ex As OutOfMemoryException
+            End Try
+        Finally
+            ReportSettings.SortColumnIndex = columns
+            For r As Integer = 1 To 5
+                ExportHelpers.SetCellValueSafe(sheet, r, 60, "")
+            Next
+        End Try
+        Dim acf = CType(GetField(arima, "LagWeights"), Double())
         Dim q = CType(GetField(arima, "CorrectionVector"), Double())
-        Assert.Equal(0.4, r(1), 12) : Assert.Equal(-0.1, r(2), 12)
+        Assert.Equal(0.4, acf(1), 12) : Assert.Equal(-0.1, acf(2), 12)
         Assert.Equal(1.4, q(1), 12) : Assert.Equal(1.4 + 0.35 / 3, q(2), 12)
     End Sub
 

@@ -380,28 +380,39 @@ Partial Public NotInheritable Class ARIMA11
     ''' <summary>
     ''' The entry PanelFrm.RunProcedure calls for this procedure: it takes the panel's records and
     ''' the panel, from which the steps read their inputs, and runs the steps the fragments hold:
-    ''' set-up first, then the computation, then the report and the plots.
+    ''' set-up first, then the computation (the estimate before the fit that uses its
+    ''' coefficients, the residual autocorrelations after the fit that gives the residuals), then
+    ''' the report, and each plot before the section that shows it. A step that fails ends the run
+    ''' with its message.
     ''' </summary>
     Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         ReportSections = Records
         OwnerPanel = Frm
+        ReDim RulerList(14)
         InitializeStrings()
         InitializeSeries()
-        EstimateTrend()
-        ApplyDifferencing()
+        If Len(ErrorMessage) = 0 Then
+            EstimateTrend()
+            RemoveTrend()
+            ApplyDifferencing()
+        End If
+        If Len(ErrorMessage) = 0 Then EstimateModel()
+        If Len(ErrorMessage) = 0 Then FitModel()
+        If Len(ErrorMessage) > 0 Then
+            Charting.RichTextHelper.AppendNote(OwnerPanel.RichTextBox_Notes, ErrorMessage)
+            Exit Sub
+        End If
         ComputeAutocorrelations()
-        WriteAcfReport()
-        FitModel()
-        EstimateModel()
         WriteReportHeader()
         WriteReport()
         WriteMatrixTable()
         WriteCoefficientRows()
-        WriteFirstSection()
-        WriteSecondSection()
+        WriteAcfReport()
         WriteResidualReport()
         BuildPlotData()
+        WriteFirstSection()
         BuildResidualPlot()
+        WriteSecondSection()
     End Sub
 End Class
 End Namespace
