@@ -377,6 +377,8 @@ Partial Module RankStatistics
                 valueCounts(1) = number
             End If
         Else
+            ' The first value starts the list, so the second is then looked up against it.
+            number = 1
             valueCounts(1) = 1
             values(1, 1) = value1
         End If
