@@ -70,13 +70,15 @@ Public Class BravatroAnalysisTests
         ReportSettings.LayoutSettings.MaxCount = 100
         ' A new document: its first heading starts a page with the report title.
         ReportSettings.LayoutSettings.CurrentCount = 0
-        Using panel As New BRAVATRO.PanelFrm()
-            run(panel)
-        End Using
-        Dim text = frm.textControl1.Text
-        ReportSettings.EditorHost = previous
-        frm.Dispose()
-        Return text
+        Try
+            Using panel As New BRAVATRO.PanelFrm()
+                run(panel)
+            End Using
+            Return frm.textControl1.Text
+        Finally
+            ReportSettings.EditorHost = previous
+            frm.Dispose()
+        End Try
     End Function
 
     <Fact>
@@ -145,12 +147,41 @@ Public Class BravatroAnalysisTests
 
     <Fact>
     Public Sub ArimaAutocorrelationsAndLjungBox()
+        ' The series 1 to 5 in sheet column 60 with the mean-only model (no AR, MA or differencing
+        ' terms; the mean is taken out): its residuals are the series about its mean 3. No file
+        ' reads the series, the orders or the search settings from the panel, so they are set here.
         Dim arima As New BRAVATRO.ARIMA11()
-        SetField(arima, "InputSeries", Series) : SetField(arima, "MeanAccumulator", 3.0) : SetField(arima, "DataLength", 5)
-        RunSteps(arima, "ComputeAutocorrelations")
-        Dim r = CType(GetField(arima, "LagWeights"), Double())
+        Dim column(1) As ValueModule.ValueType
+        column(1).VarNo = 60 : column(1).InternalType = BRAVATRO.Enums._InternalType.Numeric
+        SetField(arima, "ValueList", column) : SetField(arima, "ValueColumnIndex", 60)
+        SetField(arima, "DataLength", 5) : SetField(arima, "DifferenceCounter", 1)
+        SetField(arima, "GridSize", 20) : SetField(arima, "ResidualScale", 0.0001)
+        SetField(arima, "WeightSum", 0.05) : SetField(arima, "PaddingLength", 2)
+        SetField(arima, "Document", Report("ARIMA"))
+        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
+        Dim columns As Integer = ReportSettings.SortColumnIndex
+        ReportSettings.SortColumnIndex = 100
+        Try
+            For r As Integer = 1 To 5
+                ExportHelpers.SetCellValueSafe(sheet, r, 60, Series(r))
+            Next
+            ' The plots of the series and of the autocorrelations are drawn with the chart defaults.
+            ' The report then takes in the series plot, whose metafile libgdiplus leaves empty (0
+            ' bytes), and reading it back fails here (GDI+ out of memory): the run ends there.
+            ChartMetafileTests.LoadChartDefaults()
+            Try
+                ReportText(Sub(panel) arima.Run(39, Cells(60), panel))
+            Catch ex As OutOfMemoryException
+            End Try
+        Finally
+            ReportSettings.SortColumnIndex = columns
+            For r As Integer = 1 To 5
+                ExportHelpers.SetCellValueSafe(sheet, r, 60, "")
+            Next
+        End Try
+        Dim acf = CType(GetField(arima, "LagWeights"), Double())
         Dim q = CType(GetField(arima, "CorrectionVector"), Double())
-        Assert.Equal(0.4, r(1), 12) : Assert.Equal(-0.1, r(2), 12)
+        Assert.Equal(0.4, acf(1), 12) : Assert.Equal(-0.1, acf(2), 12)
         Assert.Equal(1.4, q(1), 12) : Assert.Equal(1.4 + 0.35 / 3, q(2), 12)
     End Sub
 
@@ -166,28 +197,59 @@ Public Class BravatroAnalysisTests
     End Sub
 
     <Fact>
-    Public Sub DescriptiveTableSplitsIntoOneTablePerLayer()
-        ' Two groups (rows) by two variables (columns) with two statistics (layers) stacked as
-        ' row (group - 1) * 2 + statistic; one table per statistic keeps groups by variables.
-        Dim d As ResultTypes.TableData
-        d.Allocate(2, 2, 2)
-        For row = 1 To 4
-            For col = 1 To 2
-                d.Cells(row, col).Text = row & "," & col
+    Public Sub DescriptiveTableHoldsTheMeanOfEachVariable()
+        ' Variables 60 and 61 over rows 1 to 4 (one variable group), the mean (statistic 4) as the
+        ' one row: (1 + 3 + 5 + 7) / 4 = 4 and (2 + 2 + 4 + 12) / 4 = 5. The panel cells put the
+        ' statistics on the rows (107) and the variables on the columns (106), no grouping
+        ' variables (2, 7). No file reads the statistics, variables or rows from the panel, so
+        ' they are set here.
+        Dim tables As New BRAVATRO.DescTables11()
+        Dim ptt As ResultTypes.PanelData
+        ptt.GroupCount = 1
+        ptt.GroupOrder = New Integer() {0, 4}
+        ptt.IncludeStats = New Integer(24) {}
+        ptt.IncludeStats(4) = -1
+        ptt.GroupNames = New String(24) {}
+        ptt.GroupNames(4) = "Mean"
+        Dim formats(24) As String
+        formats(4) = "0.000"
+        Dim variables(2) As StatisticalTypes.FactorType
+        variables(1).VarName = "A" : variables(1).Var.VarNo = 60
+        variables(2).VarName = "B" : variables(2).Var.VarNo = 61
+        SetField(tables, "ptt", ptt) : SetField(tables, "NGroups", 1) : SetField(tables, "BoxColName", formats)
+        SetField(tables, "spfctr", variables) : SetField(tables, "nFactors", 2)
+        SetField(tables, "brk", New PlotData.BreakParmType(1) {})
+        SetField(tables, "vargrp", New Integer() {0, 1, 1, 1, 1})
+        SetField(tables, "NRows", 4) : SetField(tables, "FirstRow", 1) : SetField(tables, "LastRow", 4)
+        SetField(tables, "he", Report("Descriptive tables"))
+        Dim records = Cells(200)
+        records(106).Values(0) = BRAVATRO.Enums._ItemLoc.Column
+        records(107).Values(0) = BRAVATRO.Enums._ItemLoc.Row
+        records(75).Values(0) = "60-61"
+        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
+        Dim a() As Double = {1, 3, 5, 7}, b() As Double = {2, 2, 4, 12}
+        Dim columns As Integer = ReportSettings.SortColumnIndex
+        ReportSettings.SortColumnIndex = 100
+        ' The panel's list texts (the statistics list of cell 129 is empty here).
+        Dim lists() As String = ReportSettings.ColumnHeaders
+        ReportSettings.ColumnHeaders = New String() {""}
+        Dim text As String
+        Try
+            For r As Integer = 1 To 4
+                ExportHelpers.SetCellValueSafe(sheet, r, 60, a(r - 1))
+                ExportHelpers.SetCellValueSafe(sheet, r, 61, b(r - 1))
             Next
-        Next
-        Dim e As ResultTypes.ReportOptions
-        e.NoteContents = BRAVATRO.Enums._TableContents.Stats
-        e.TitleContents = BRAVATRO.Enums._TableContents.Group1
-        e.LabelContents = BRAVATRO.Enums._TableContents.Data
-        e.ValueLocation = BRAVATRO.Enums._ItemLoc.Row
-        e.LabelLocation = BRAVATRO.Enums._ItemLoc.Column
-        e.TitleLocation = BRAVATRO.Enums._ItemLoc.Table
-        Dim split = GetType(BRAVATRO.DescTables11).GetMethod("SplitTablesByGroup", BindingFlags.NonPublic Or BindingFlags.Instance)
-        Dim tables = CType(split.Invoke(New BRAVATRO.DescTables11(), New Object() {d, e}), ResultTypes.TableCollection)
-        Assert.Equal(2, tables.Count)
-        ' The second statistic of group 2, variable 1 is stacked row 4.
-        Assert.Equal("4,1", tables.Tables(2).Cells(2, 1).Text)
-        Assert.Equal("1,2", tables.Tables(1).Cells(1, 2).Text)
+            text = ReportText(Sub(panel) tables.Run(393, records, panel))
+        Finally
+            ReportSettings.SortColumnIndex = columns
+            ReportSettings.ColumnHeaders = lists
+            For r As Integer = 1 To 4
+                ExportHelpers.SetCellValueSafe(sheet, r, 60, "")
+                ExportHelpers.SetCellValueSafe(sheet, r, 61, "")
+            Next
+        End Try
+        ' The one table's row: the statistic, then the variables' cells (the separators are
+        ' the printer's hidden strings).
+        Assert.Contains("Mean" & StringTable2.GetText(509393) & "4.000" & StringTable2.GetText(171779) & "5.000", text)
     End Sub
 End Class
