@@ -95,8 +95,6 @@ Public Class ControlChartTests
                                           SetField(a, "_captions", Enumerable.Repeat("", 201).ToArray())
                                           SetField(a, "_levelCount", 1)
                                           SetField(a, "_alpha", 0.05)
-                                          ' The edges of the seven histogram bins, in sigmas from the mean.
-                                          SetField(a, "_deviationArray", New Double() {0, 0, -2.5, -1.5, -0.5, 0.5, 1.5, 2.5})
                                       End Sub)
         p = CType(GetField(analyzer, "_chartParams"), ChartDataModule.QCXbarParmsType)
         Dim sigma As Double = 3 / 1.693
