@@ -683,10 +683,14 @@ Friend NotInheritable Class CorrelationAnalysis
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         dataRecords = Records
         panel = Frm
+        ' SetRulers fills stops 1 and 2; nothing else sizes the array.
+        ReDim rulers(2)
         SetRulers()
-        WriteReport()
-        ComputeSpearman()
+        ' The report prints the matrices, so they are computed first: Pearson, then Spearman,
+        ' whose counts replace Pearson's (see ComputeSpearman).
         ComputePearson()
+        ComputeSpearman()
+        WriteReport()
     End Sub
 End Class
 End Namespace
