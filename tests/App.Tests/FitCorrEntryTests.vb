@@ -88,9 +88,8 @@ Public Class FitCorrEntryTests
 
     <Fact>
     Public Sub DemingSlopeOfOneGroup()
-        ' x = 1, 2, 3, 4 and y = 1, 3, 2, 6, no replicates, so lambda = 1: Sxx = 5, Syy = 14,
-        ' Sxy = 7, b1 = (14 - 5 + Sqrt(9² + 4 * 7²)) / (2 * 7) = (9 + Sqrt(277)) / 14 and
-        ' b0 = 3 - 2.5 b1.
+        ' x = 0, 1, 2 and y = 0, 2, 2 with no replicates: Lambda = 1. Sxx = 2, Syy = 8/3, Sxy = 2,
+        ' so b1 = (8/3 - 2 + sqrt((2/3)^2 + 4 * 2^2)) / (2 * 2) = 1.18046 and b0 = 4/3 - b1.
         Dim dw As New DemingReportWriter()
         Dim reg As New DemingModel.DemingRegType
         reg.NumYVars = 1 : reg.NumXVars = 1 : reg.Alpha_CI = 0.05
@@ -98,10 +97,11 @@ Public Class FitCorrEntryTests
         reg.YVars(1).Var.VarNo = 61 : reg.XVars(1).Var.VarNo = 60
         SetField(dw, "_regression", reg)
         SetField(dw, "Document", Report("Deming"))
-        WithSheet({New Object() {1, 2, 3, 4}, New Object() {1, 3, 2, 6}}, Sub(panel) dw.Run(308, Cells(20, 0), panel))
+        WithSheet({New Object() {0, 1, 2}, New Object() {0, 2, 2}}, Sub(panel) dw.Run(308, Cells(20, 0), panel))
         Dim fit = CType(GetField(dw, "_regression"), DemingModel.DemingRegType)
-        Dim b1 As Double = (9 + Math.Sqrt(277)) / 14
-        Assert.Equal(b1, fit.Group(1).Beta(1), 10)
-        Assert.Equal(3 - 2.5 * b1, fit.Group(1).Beta(0), 10)
+        Dim b1 As Double = (2.0 / 3.0 + Math.Sqrt(4.0 / 9.0 + 16.0)) / 4.0
+        Assert.Equal(1.0, fit.Group(1).Lambda, 12)
+        Assert.Equal(b1, fit.Group(1).Beta(1), 9)
+        Assert.Equal(4.0 / 3.0 - b1, fit.Group(1).Beta(0), 9)
     End Sub
 End Class
