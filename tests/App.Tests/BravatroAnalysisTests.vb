@@ -155,17 +155,6 @@ Public Class BravatroAnalysisTests
     End Sub
 
     <Fact>
-    Public Sub CorrelogramAutocorrelationsAndLjungBox()
-        Dim report As New CorrelogramReport()
-        SetField(report, "Abscissas2", Series) : SetField(report, "Mean", 3.0) : SetField(report, "SeriesLength", 5)
-        RunSteps(report, "ComputeCorrelations")
-        Dim r = CType(GetField(report, "Correlations"), Double())
-        Dim q = CType(GetField(report, "Intercepts"), Double())
-        Assert.Equal(0.4, r(1), 12) : Assert.Equal(-0.1, r(2), 12)
-        Assert.Equal(1.4, q(1), 12) : Assert.Equal(1.4 + 0.35 / 3, q(2), 12)
-    End Sub
-
-    <Fact>
     Public Sub DescriptiveTableSplitsIntoOneTablePerLayer()
         ' Two groups (rows) by two variables (columns) with two statistics (layers) stacked as
         ' row (group - 1) * 2 + statistic; one table per statistic keeps groups by variables.

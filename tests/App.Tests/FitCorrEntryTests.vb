@@ -104,4 +104,40 @@ Public Class FitCorrEntryTests
         Assert.Equal(b1, fit.Group(1).Beta(1), 9)
         Assert.Equal(4.0 / 3.0 - b1, fit.Group(1).Beta(0), 9)
     End Sub
+
+    <Fact>
+    Public Sub CorrelogramOfTheResidualsOfAMeanModel()
+        ' The series 1, 2, 3, 4, 5 with no AR or MA term and no mean removed: the forecasts are 0,
+        ' the residuals the series itself, about its mean 3: c0 = 10 / 5 = 2, c1 = 4 / 5,
+        ' c2 = -1 / 5, so r1 = 0.4 and r2 = -0.1; Ljung-Box Q(1) = 5 * 7 * 0.16 / 4 = 1.4,
+        ' Q(2) = 1.4 + 35 * 0.01 / 3.
+        ChartMetafileTests.LoadChartDefaults()
+        Dim arima As New CorrelogramReport()
+        Dim vars(1) As ValueModule.ValueType
+        vars(1).VarNo = 60
+        SetField(arima, "Values", vars) : SetField(arima, "ValueIndex", 60)
+        SetField(arima, "Order", 5) : SetField(arima, "ExtraCount", 1)
+        SetField(arima, "ColumnFactor", 1) : SetField(arima, "Axis", 10)
+        SetField(arima, "Alpha", 0.0001) : SetField(arima, "Beta", 0.05)
+        SetField(arima, "Document", Report("Correlogram"))
+        ' The tab stops and labels are set by no fragment.
+        SetField(arima, "Rulers", New PlotData.RulerType(14) {})
+        SetField(arima, "_labels", Enumerable.Repeat("", 71).ToArray())
+        ' Records 24 and 28 hold the two plots' settings (blank: the defaults), 25 and 29 their edit switches.
+        Dim records = Cells(30, 0)
+        records(24).Values(0) = "" : records(28).Values(0) = ""
+        WithSheet({New Object() {1, 2, 3, 4, 5}}, Sub(panel)
+                                                          Try
+                                                              arima.Run(34, records, panel)
+                                                          Catch ex As OutOfMemoryException
+                                                              ' Mono's GDI+ records the two charts' metafiles empty, and the
+                                                              ' picture section cannot read them back: the run ends there,
+                                                              ' after the tables.
+                                                          End Try
+                                                      End Sub)
+        Dim r = CType(GetField(arima, "Correlations"), Double())
+        Dim q = CType(GetField(arima, "Intercepts"), Double())
+        Assert.Equal(0.4, r(1), 12) : Assert.Equal(-0.1, r(2), 12)
+        Assert.Equal(1.4, q(1), 12) : Assert.Equal(1.4 + 0.35 / 3, q(2), 12)
+    End Sub
 End Class

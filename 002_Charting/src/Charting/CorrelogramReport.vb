@@ -366,15 +366,17 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
 		Entries = Records
 		Panel = Frm
-		Initialize()
 		ApplyRulerSettings()
+		' The series is read, its trend found and differenced before the fit (Initialize); the
+		' forecast step leaves the residuals whose correlations the table reports.
 		ComputeRanks()
+		ComputeRegression()
+		RunIterations()
+		Initialize()
+		RunDeconvolution()
 		ComputeCorrelations()
 		WriteCorrelationTable()
 		WriteReport()
-		RunDeconvolution()
-		ComputeRegression()
-		RunIterations()
 		WriteSectionPages()
 		WriteSummaryPage()
 		ConfigureMatrix()
