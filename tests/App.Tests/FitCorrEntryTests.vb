@@ -140,4 +140,31 @@ Public Class FitCorrEntryTests
         Assert.Equal(0.4, r(1), 12) : Assert.Equal(-0.1, r(2), 12)
         Assert.Equal(1.4, q(1), 12) : Assert.Equal(1.4 + 0.35 / 3, q(2), 12)
     End Sub
+
+    <Fact>
+    Public Sub ScalingOfThreePointsOnALine()
+        ' The data window holds the dissimilarities of three points at 0, 1 and 2 (rows and
+        ' columns 1 to 3): d12 = d23 = 1, d13 = 2. Double centring -D²/2 gives B = x xT with
+        ' x = (-1, 0, 1), whose one nonzero eigenvalue is 1 + 0 + 1 = 2.
+        Dim mds As New ClusterAnalysis3()
+        Dim vars(3) As ValueModule.ValueType
+        vars(1).VarNo = 60 : vars(2).VarNo = 61 : vars(3).VarNo = 62
+        SetField(mds, "VariableDescriptors", vars) : SetField(mds, "Data", New Object(100) {})
+        SetField(mds, "MaxRows", 3) : SetField(mds, "RecordCount", 3)
+        SetField(mds, "Method", 0) : SetField(mds, "Column", 1)
+        SetField(mds, "BaseLines", 1) : SetField(mds, "Pivot", 1) : SetField(mds, "Columns", 1)
+        SetField(mds, "Generation", 50) : SetField(mds, "Cost", 0.000001) : SetField(mds, "SumSquares", 0.000001)
+        SetField(mds, "Labels", Enumerable.Repeat("", 101).ToArray())
+        SetField(mds, "Header", Report("Scaling"))
+        SetField(mds, "Aliases", New String() {"", "a", "b", "c"})
+        SetField(mds, "Rulers", New PlotData.RulerType(9) {})
+        ' The plots' edit switch and settings: records 1 and 2 here.
+        SetField(mds, "Step", 1) : SetField(mds, "Kind", 2)
+        Dim records = Cells(100, 0)
+        records(2).Values(0) = ""
+        ChartMetafileTests.LoadChartDefaults()
+        WithSheet({New Object() {0, 1, 2}, New Object() {1, 0, 1}, New Object() {2, 1, 0}}, Sub(panel) mds.Run(52, records, panel))
+        Dim eigen = CType(GetField(mds, "Corrections"), Double())
+        Assert.Equal(2.0, eigen(1), 9)
+    End Sub
 End Class

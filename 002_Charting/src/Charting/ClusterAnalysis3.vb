@@ -311,8 +311,9 @@ Friend NotInheritable Partial Class ClusterAnalysis3
 	Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
 		Sections = Records
 		Panel = Frm
-		Initialize()
+		' The pair values are read (or computed) before the scaling fits them.
 		ComputeClusters()
+		Initialize()
 		BuildPairwisePlots()
 		DrawVariablePlot()
 		AssignMatrixVariables()
