@@ -21,8 +21,8 @@ Public Class FitCorrEntryTests
     End Function
 
     ' Puts the columns into the data window from column 60 on, runs the procedure with an
-    ' output window, and empties the columns again.
-    Private Shared Sub WithSheet(columns()() As Object, run As Action(Of BRAVATRO.PanelFrm))
+    ' output window, and empties the columns again; gives the report's text.
+    Private Shared Function WithSheet(columns()() As Object, run As Action(Of BRAVATRO.PanelFrm)) As String
         Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
         Dim frm As New BRAVATRO.OutputFrm(DpiScaler.SizeMode.Normal, 1)
         frm.StartOutputFrm()
@@ -32,6 +32,9 @@ Public Class FitCorrEntryTests
         ReportSettings.LayoutSettings.CurrentCount = 0
         Dim sortColumns As Integer = ReportSettings.SortColumnIndex
         ReportSettings.SortColumnIndex = 100
+        ' Variables are named by their labels in the sheet's label list.
+        Dim labels() As String = ReportSettings.ColumnLabels
+        ReportSettings.ColumnLabels = New String(100) {}
         Try
             For c As Integer = 0 To columns.Length - 1
                 For r As Integer = 1 To columns(c).Length
@@ -39,10 +42,19 @@ Public Class FitCorrEntryTests
                 Next
             Next
             Using panel As New BRAVATRO.PanelFrm()
-                run(panel)
+                ' As RunProcedure does before it starts a procedure.
+                Dim previousPanel = ReportPrinter.ProcedureForm
+                ReportPrinter.ProcedureForm = panel
+                Try
+                    run(panel)
+                Finally
+                    ReportPrinter.ProcedureForm = previousPanel
+                End Try
             End Using
+            Return frm.textControl1.Text
         Finally
             ReportSettings.SortColumnIndex = sortColumns
+            ReportSettings.ColumnLabels = labels
             ReportSettings.EditorHost = previous
             frm.Dispose()
             For c As Integer = 0 To columns.Length - 1
@@ -51,7 +63,7 @@ Public Class FitCorrEntryTests
                 Next
             Next
         End Try
-    End Sub
+    End Function
 
     ' A new report: its first heading starts a page with the title.
     Private Shared Function Report(title As String) As PlotData.HeType
@@ -166,5 +178,29 @@ Public Class FitCorrEntryTests
         WithSheet({New Object() {0, 1, 2}, New Object() {1, 0, 1}, New Object() {2, 1, 0}}, Sub(panel) mds.Run(52, records, panel))
         Dim eigen = CType(GetField(mds, "Corrections"), Double())
         Assert.Equal(2.0, eigen(1), 9)
+    End Sub
+
+    <Fact>
+    Public Sub CurveFitOfAStraightLine()
+        ' Model class 2 with the one term X (box 42): y = A + B1 X. x = 1, 2, 3, 4 and
+        ' y = 3, 4, 6, 8: Sxx = 5, Sxy = (-1.5)(-2.25) + (-0.5)(-1.25) + (0.5)(0.75) + (1.5)(2.75)
+        ' = 8.5, so B1 = 1.7 and A = 5.25 - 1.7 * 2.5 = 1. Residuals 0.3, -0.4, -0.1, 0.2: the
+        ' analysis of variance's error row has 4 - 2 = 2 df, SS 0.09 + 0.16 + 0.01 + 0.04 = 0.3
+        ' and mean square 0.15 (format of box 104).
+        Dim fw As New FitReportWriter()
+        Dim records = Cells(170, 0)
+        records(1).Values(0) = "61" : records(3).Values(0) = "60"
+        records(2).Values(0) = 5
+        records(45).Values(0) = 2 : records(42).Values(0) = 1
+        records(46).Values(0) = 0.01 : records(47).Values(0) = 10 : records(48).Values(0) = 0.1
+        records(50).Values(0) = 20 : records(54).Values(0) = 95 : records(61).Values(0) = 1
+        records(66).Values(0) = "" : records(67).Values(0) = "" : records(71).Values(0) = ""
+        records(104).Values(0) = "0.0000"
+        For i As Integer = 83 To 86
+            records(i).Values(0) = ""
+        Next
+        SetField(fw, "_document", Report("Curve fit"))
+        Dim text = WithSheet({New Object() {1, 2, 3, 4}, New Object() {3, 4, 6, 8}}, Sub(panel) fw.Run(394, records, panel))
+        Assert.Contains(vbTab & "2" & vbTab & "0.3000" & vbTab & "0.1500", text)
     End Sub
 End Class

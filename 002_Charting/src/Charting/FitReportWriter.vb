@@ -236,21 +236,30 @@ NotInheritable Partial Friend Class FitReportWriter
         Dim residualFit As CurveFit.CFitType
         Dim errorCode As Integer
         InitLabels()
+        ' The function symbols and the parameter arrays (MaxBetas) come first: the settings
+        ' read below use them, and a custom model (class 0) relies on the slots sized here.
+        InitializeFitArrays(fit)
         LoadSettings(fit)
         ' A setting that failed its range check ends the run with its message in FormError.
         If fit.FormError <> "" Then Exit Sub
         LoadFitTransforms(fit)
-        InitializeFit(fit)
-        SetupFitParameters(fit)
-        InitializeFitArrays(fit)
+        If fit.FormError <> "" Then Exit Sub
         BuildModelStrings(fit)
+        ' The linear sweep gives the starting estimates that the bounds and the search refine.
+        RunSweep(fit)
+        If fit.FormError <> "" Then Exit Sub
         BuildModelString(fit)
         ApplyBounds(fit)
-        RunSweep(fit)
         RunMarquardtIterations(fit)
         SetPlotTitles(fit)
         StoreResults(fit)
+        ' The analysis of variance and the parameter correlations, as the sibling fit's entry
+        ' (FitReportWriter2) reports them.
+        WriteAnovaTable(fit)
+        WriteCorrelationTable(fit)
         ' The residual reports use the fit of the absolute transformed residuals, when it can be made.
+        ' It starts as a copy of the fit: CopyFitData sizes its arrays from the copy's NumObs.
+        residualFit = CType(fit.Clone, CurveFit.CFitType)
         CopyFitData(fit, residualFit, errorCode)
         If errorCode = 0 Then
             WriteNormalityTest(fit, residualFit)
