@@ -203,4 +203,29 @@ Public Class FitCorrEntryTests
         Dim text = WithSheet({New Object() {1, 2, 3, 4}, New Object() {3, 4, 6, 8}}, Sub(panel) fw.Run(394, records, panel))
         Assert.Contains(vbTab & "2" & vbTab & "0.3000" & vbTab & "0.1500", text)
     End Sub
+
+    <Fact>
+    Public Sub RationalFitOfExactData()
+        ' Model class 2 with X in the numerator (box 42) and in the denominator (box 11):
+        ' y = (A + B1 X) / (1 + C1 X). The data y = (1 + 2x) / (1 + x) at x = 0, 1, 2, 3 (1, 3/2,
+        ' 5/3, 7/4) lie on the model, so the linear start y = A + B1 x - C1 x y is exact, the error
+        ' row has 4 - 3 = 1 df and SS 0, and the model row (3 df) takes the whole uncorrected
+        ' SS 1 + 9/4 + 25/9 + 49/16 = 9.0903, mean square 3.0301.
+        Dim fw As New FitReportWriter2()
+        Dim records = Cells(170, 0)
+        records(1).Values(0) = "61" : records(3).Values(0) = "60"
+        records(2).Values(0) = 5
+        records(45).Values(0) = 2 : records(42).Values(0) = 1 : records(11).Values(0) = 1
+        records(46).Values(0) = 0.01 : records(47).Values(0) = 10 : records(48).Values(0) = 0.1
+        records(50).Values(0) = 20 : records(54).Values(0) = 95 : records(61).Values(0) = 1
+        records(66).Values(0) = "" : records(67).Values(0) = "" : records(71).Values(0) = ""
+        records(104).Values(0) = "0.0000"
+        For i As Integer = 83 To 86
+            records(i).Values(0) = ""
+        Next
+        SetField(fw, "_document", Report("Rational fit"))
+        Dim text = WithSheet({New Object() {0, 1, 2, 3}, New Object() {1, 1.5, 5 / 3, 1.75}}, Sub(panel) fw.Run(356, records, panel))
+        Assert.Contains(vbTab & "3" & vbTab & "9.0903" & vbTab & "3.0301", text)
+        Assert.Contains(vbTab & "1" & vbTab & "0.0000" & vbTab & "0.0000", text)
+    End Sub
 End Class

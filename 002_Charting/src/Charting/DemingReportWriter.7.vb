@@ -172,7 +172,7 @@ Partial Friend NotInheritable Class DemingReportWriter
                 If Tolerances.PageLayout.LineCount > ReportSettings.LayoutSettings.MaxCount Then WriteHeaderBlock()
 
                 _rowValues(1) = .Name
-                _rowValues(2) = Tolerances.ColumnLabels(.FCol)
+                _rowValues(2) = ReportSettings.ColumnLabels(.FCol)
                 ReportPrinter.WriteCell(_rowValues(1), 0, _rowValues(2), 0, Document)
 
             End With

@@ -352,9 +352,9 @@ Partial Friend NotInheritable Class FitReportWriter2
         _document.PageTitle.Title = "Residual Diagnostic Plots"
         _document.PageTitle.Line1a = "Response Y: "
         ' Column labels are looked up by the fit's variable indices.
-        _document.PageTitle.Line1b = Tolerances.ColumnLabels(fit.YVar)
+        _document.PageTitle.Line1b = ReportSettings.ColumnLabels(fit.YVar)
         _document.PageTitle.Line2a = "Predictor X: "
-        _document.PageTitle.Line2b = Tolerances.ColumnLabels(fit.XVar)
+        _document.PageTitle.Line2b = ReportSettings.ColumnLabels(fit.XVar)
 
         _document.FirstSectionTitle = 1
 

@@ -252,15 +252,19 @@ Partial Friend NotInheritable Class FitReportWriter2
       ' The fit record carries the settings read from the cells through the fit to the report.
       Dim fit As CurveFit.CFitType
       InitializeLabels()
-      ReadInputs(fit)
+      ' The function symbols and the parameter arrays (MaxBetas) come first: the settings read
+      ' below use them, and a custom model (class 0) relies on the slots sized here.
+      InitializeFitArrays(fit)
+      LoadFitSettings(fit)
       ' A setting that failed its check ends the run with its message in FormError.
       If fit.FormError <> "" Then Exit Sub
-      PrepareFitSettings(fit)
-      LoadFitSettings(fit)
-      InitializeFit(fit)
-      InitializeFitArrays(fit)
+      ' The data are read for the variables and rows the settings name.
+      ReadInputs(fit)
+      If fit.FormError <> "" Then Exit Sub
       BuildModelStrings(fit)
+      ' The linear regression gives the starting estimates that the bounds and the search refine.
       ComputeRegression(fit)
+      If fit.FormError <> "" Then Exit Sub
       BuildModelString(fit)
       ApplyParameterBounds(fit)
       RunMarquardtFit(fit)
