@@ -186,22 +186,32 @@ Public Class FitCorrEntryTests
         ' y = 3, 4, 6, 8: Sxx = 5, Sxy = (-1.5)(-2.25) + (-0.5)(-1.25) + (0.5)(0.75) + (1.5)(2.75)
         ' = 8.5, so B1 = 1.7 and A = 5.25 - 1.7 * 2.5 = 1. Residuals 0.3, -0.4, -0.1, 0.2: the
         ' analysis of variance's error row has 4 - 2 = 2 df, SS 0.09 + 0.16 + 0.01 + 0.04 = 0.3
-        ' and mean square 0.15 (format of box 104).
+        ' and mean square 0.15 (format of box 104). The predicted values, stored in column 63
+        ' (box 83), are 1 + 1.7 x: 2.7 at x = 1 and 7.8 at x = 4.
         Dim fw As New FitReportWriter()
         Dim records = Cells(170, 0)
         records(1).Values(0) = "61" : records(3).Values(0) = "60"
         records(2).Values(0) = 5
         records(45).Values(0) = 2 : records(42).Values(0) = 1
         records(46).Values(0) = 0.01 : records(47).Values(0) = 10 : records(48).Values(0) = 0.1
-        records(50).Values(0) = 20 : records(54).Values(0) = 95 : records(61).Values(0) = 1
+        records(50).Values(0) = 20 : records(54).Values(0) = 95 : records(61).Values(0) = 1 : records(58).Values(0) = 1 : records(64).Values(0) = 1 : records(57).Values(0) = 1
         records(66).Values(0) = "" : records(67).Values(0) = "" : records(71).Values(0) = ""
         records(104).Values(0) = "0.0000"
-        For i As Integer = 83 To 86
+        records(83).Values(0) = "63"
+        For i As Integer = 84 To 86
             records(i).Values(0) = ""
         Next
         SetField(fw, "_document", Report("Curve fit"))
-        Dim text = WithSheet({New Object() {1, 2, 3, 4}, New Object() {3, 4, 6, 8}}, Sub(panel) fw.Run(394, records, panel))
+        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
+        Dim first, last As Object
+        Dim text = WithSheet({New Object() {1, 2, 3, 4}, New Object() {3, 4, 6, 8}, New Object() {"", "", "", ""}},
+                             Sub(panel)
+                                 fw.Run(394, records, panel)
+                                 first = ExportHelpers.GetCellValue(sheet, 1, 63) : last = ExportHelpers.GetCellValue(sheet, 4, 63)
+                             End Sub)
         Assert.Contains(vbTab & "2" & vbTab & "0.3000" & vbTab & "0.1500", text)
+        Assert.Equal(2.7, CDbl(first), 9)
+        Assert.Equal(7.8, CDbl(last), 9)
     End Sub
 
     <Fact>
@@ -217,7 +227,7 @@ Public Class FitCorrEntryTests
         records(2).Values(0) = 5
         records(45).Values(0) = 2 : records(42).Values(0) = 1 : records(11).Values(0) = 1
         records(46).Values(0) = 0.01 : records(47).Values(0) = 10 : records(48).Values(0) = 0.1
-        records(50).Values(0) = 20 : records(54).Values(0) = 95 : records(61).Values(0) = 1
+        records(50).Values(0) = 20 : records(54).Values(0) = 95 : records(61).Values(0) = 1 : records(58).Values(0) = 1 : records(64).Values(0) = 1 : records(57).Values(0) = 1
         records(66).Values(0) = "" : records(67).Values(0) = "" : records(71).Values(0) = ""
         records(104).Values(0) = "0.0000"
         For i As Integer = 83 To 86

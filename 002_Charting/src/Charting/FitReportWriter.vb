@@ -251,6 +251,9 @@ NotInheritable Partial Friend Class FitReportWriter
         BuildModelString(fit)
         ApplyBounds(fit)
         RunMarquardtIterations(fit)
+        ' The search ends without its statistics: the standard errors, the parameter correlations and
+        ' the inverse the prediction limits use come from the last cross-product matrix (Jacobian).
+        CurveFitMath.ComputeStatisticsArrays(fit.FPT, fit.Corr, fit.FPT.CorrInv, fit.Jacobian, fit.StdErr, fit.FPT.FixedBound, fit.SSCP, fit.T0)
         SetPlotTitles(fit)
         StoreResults(fit)
         ' The analysis of variance and the parameter correlations, as the sibling fit's entry

@@ -268,6 +268,9 @@ Partial Friend NotInheritable Class FitReportWriter2
       BuildModelString(fit)
       ApplyParameterBounds(fit)
       RunMarquardtFit(fit)
+      ' The search ends without its statistics: the standard errors, the parameter correlations and
+      ' the inverse the prediction limits use come from the last cross-product matrix (Jacobian).
+      CurveFitMath.ComputeStatisticsArrays(fit.FPT, fit.Corr, fit.FPT.CorrInv, fit.Jacobian, fit.StdErr, fit.FPT.FixedBound, fit.SSCP, fit.T0)
       SetPlotTitles(fit)
       StoreResults(fit)
       WriteAnovaTable(fit)
