@@ -76,10 +76,12 @@ Public Class FitCorrEntryTests
     <Fact>
     Public Sub PearsonCorrelationOfTwoColumns()
         ' x = 1, 2, 3, 4 and y = 2, 1, 4, 3: Sxx = Syy = 5, Sxy = (-1.5)(-0.5) + (-0.5)(-1.5)
-        ' + (0.5)(1.5) + (1.5)(0.5) = 3, r = 3 / 5 = 0.6.
+        ' + (0.5)(1.5) + (1.5)(0.5) = 3, r = 3 / 5 = 0.6. The data are their own ranks, so
+        ' Spearman's r is 0.6 too. With r, p and n rows (box 6) on 4 - 2 = 2 df:
+        ' t = 0.6 Sqrt(2 / 0.64) = 1.06066 and the two-sided p = 1 - t / Sqrt(2 + t²) = 0.4.
         Dim ca As New CorrelationAnalysis()
         Dim records = Cells(20, 0)
-        records(3).Values(0) = 2 : records(4).Values(0) = 1
+        records(3).Values(0) = 2 : records(4).Values(0) = 1 : records(6).Values(0) = 1
         Dim vars(2) As ValueModule.ValueType
         vars(1).VarNo = 60 : vars(2).VarNo = 61
         SetField(ca, "valueRecords", vars)
@@ -96,6 +98,11 @@ Public Class FitCorrEntryTests
         WithSheet({New Object() {1, 2, 3, 4}, New Object() {2, 1, 4, 3}}, Sub(panel) ca.Run(56, records, panel))
         Dim r = CType(GetField(ca, "pearsonMatrix"), Double(,))
         Assert.Equal(0.6, r(1, 3), 12)
+        ' The last table printed (Spearman's): rows r, p, n of the first variable.
+        Dim table = CType(GetField(ca, "reportMatrix"), Double(,))
+        Assert.Equal(0.6, table(1, 2), 12)
+        Assert.Equal(0.4, table(2, 2), 6)
+        Assert.Equal(4.0, table(3, 2))
     End Sub
 
     <Fact>
