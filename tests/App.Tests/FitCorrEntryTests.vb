@@ -193,7 +193,8 @@ Public Class FitCorrEntryTests
         ' y = 3, 4, 6, 8: Sxx = 5, Sxy = (-1.5)(-2.25) + (-0.5)(-1.25) + (0.5)(0.75) + (1.5)(2.75)
         ' = 8.5, so B1 = 1.7 and A = 5.25 - 1.7 * 2.5 = 1. Residuals 0.3, -0.4, -0.1, 0.2: the
         ' analysis of variance's error row has 4 - 2 = 2 df, SS 0.09 + 0.16 + 0.01 + 0.04 = 0.3
-        ' and mean square 0.15 (format of box 104). The predicted values, stored in column 63
+        ' and mean square 0.15 (format of box 104); the model row (1 df) has Syy - 0.3 = 14.75 - 0.3
+        ' = 14.45 = B1 Sxy. The predicted values, stored in column 63
         ' (box 83), are 1 + 1.7 x: 2.7 at x = 1 and 7.8 at x = 4.
         Dim fw As New FitReportWriter()
         Dim records = Cells(170, 0)
@@ -217,6 +218,7 @@ Public Class FitCorrEntryTests
                                  first = ExportHelpers.GetCellValue(sheet, 1, 63) : last = ExportHelpers.GetCellValue(sheet, 4, 63)
                              End Sub)
         Assert.Contains(vbTab & "2" & vbTab & "0.3000" & vbTab & "0.1500", text)
+        Assert.Contains(vbTab & "1" & vbTab & "14.4500" & vbTab & "14.4500", text)
         Assert.Equal(2.7, CDbl(first), 9)
         Assert.Equal(7.8, CDbl(last), 9)
     End Sub

@@ -67,8 +67,8 @@ Namespace Charting
                         _rowValues = New Object(7) {}
                         _rowValues(1) = StringTable2.GetText(725667)
                         _rowValues(2) = (d.FPT.NumParms - 1).ToString()
-                        _rowValues(3) = FormatHelpers.FormatNumber(d.ModelSS, d.FmtSS)
-                        _rowValues(4) = FormatHelpers.FormatNumber(d.ModelSS / (d.FPT.NumParms - 1), d.FmtSS)
+                        _rowValues(3) = FormatHelpers.FormatNumber(d.FPT.SSReg, d.FmtSS)
+                        _rowValues(4) = FormatHelpers.FormatNumber(d.FPT.SSReg / (d.FPT.NumParms - 1), d.FmtSS)
                         ReportPrinter.WriteCell(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _document)
                     End If
 

@@ -62,8 +62,8 @@ Namespace Charting
                 ReDim _rowValues(7)
                 _rowValues(1) = StringTable2.GetText(725667)
                 _rowValues(2) = (Fit.FPT.NumParms - 1).ToString()
-                _rowValues(3) = FormatHelpers.FormatNumber(Fit.ModelSS, Fit.FmtSS)
-                _rowValues(4) = FormatHelpers.FormatNumber(Fit.ModelSS / (Fit.FPT.NumParms - 1), Fit.FmtSS)
+                _rowValues(3) = FormatHelpers.FormatNumber(Fit.FPT.SSReg, Fit.FmtSS)
+                _rowValues(4) = FormatHelpers.FormatNumber(Fit.FPT.SSReg / (Fit.FPT.NumParms - 1), Fit.FmtSS)
                 ReportPrinter.WriteCell(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), 0, _document)
             End If
             ' This always holds after the DF guard above, so the residual row is always written.
