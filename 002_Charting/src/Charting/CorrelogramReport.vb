@@ -366,7 +366,6 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
 		Entries = Records
 		Panel = Frm
-		ApplyRulerSettings()
 		' The series is read, its trend found and differenced before the fit (Initialize); the
 		' forecast step leaves the residuals whose correlations the table reports.
 		ComputeRanks()
@@ -380,12 +379,15 @@ Partial Friend NotInheritable Class CorrelogramReport
 		WriteSectionPages()
 		WriteSummaryPage()
 		ConfigureMatrix()
+		BuildLayout()
+		RoundSeries()
+		' The charts come last: the series plot's pictures (RowCount) and then the correlogram's
+		' (ColumnCount, which ApplyRulerSettings writes once BuildSummaryPlot has made them).
 		BuildLinePoints()
 		BuildLinePlot()
 		BuildSummaryPlot()
 		WritePictureSection()
-		BuildLayout()
-		RoundSeries()
+		ApplyRulerSettings()
 	End Sub
 End Class
 End Namespace
