@@ -194,15 +194,17 @@ Public Class FitCorrEntryTests
         ' = 8.5, so B1 = 1.7 and A = 5.25 - 1.7 * 2.5 = 1. Residuals 0.3, -0.4, -0.1, 0.2: the
         ' analysis of variance's error row has 4 - 2 = 2 df, SS 0.09 + 0.16 + 0.01 + 0.04 = 0.3
         ' and mean square 0.15 (format of box 104); the model row (1 df) has Syy - 0.3 = 14.75 - 0.3
-        ' = 14.45 = B1 Sxy. The predicted values, stored in column 63
-        ' (box 83), are 1 + 1.7 x: 2.7 at x = 1 and 7.8 at x = 4.
+        ' = 14.45 = B1 Sxy. The predicted values, stored in column 63 (box 83), are 1 + 1.7 x:
+        ' 2.7 at x = 1 and 7.8 at x = 4.
         Dim fw As New FitReportWriter()
         Dim records = Cells(170, 0)
         records(1).Values(0) = "61" : records(3).Values(0) = "60"
         records(2).Values(0) = 5
         records(45).Values(0) = 2 : records(42).Values(0) = 1
         records(46).Values(0) = 0.01 : records(47).Values(0) = 10 : records(48).Values(0) = 0.1
-        records(50).Values(0) = 20 : records(54).Values(0) = 95 : records(61).Values(0) = 1 : records(58).Values(0) = 1 : records(64).Values(0) = 1 : records(57).Values(0) = 1
+        records(50).Values(0) = 20 : records(54).Values(0) = 95
+        ' The analysis of variance, residual, normality and correlation reports.
+        records(61).Values(0) = 1 : records(58).Values(0) = 1 : records(64).Values(0) = 1 : records(57).Values(0) = 1
         records(66).Values(0) = "" : records(67).Values(0) = "" : records(71).Values(0) = ""
         records(104).Values(0) = "0.0000"
         records(83).Values(0) = "63"
@@ -227,8 +229,8 @@ Public Class FitCorrEntryTests
     Public Sub RationalFitOfExactData()
         ' Model class 2 with X in the numerator (box 42) and in the denominator (box 11):
         ' y = (A + B1 X) / (1 + C1 X). The data y = (1 + 2x) / (1 + x) at x = 0, 1, 2, 3 (1, 3/2,
-        ' 5/3, 7/4) lie on the model, so the linear start y = A + B1 x - C1 x y is exact, the error
-        ' row has 4 - 3 = 1 df and SS 0, and the model row (3 df) takes the whole uncorrected
+        ' 5/3, 7/4) lie on the model, so the linear start y = A + B1 x - C1 x y is exact: the error
+        ' row has 4 - 3 = 1 df and SS 0, and the uncorrected regression row (3 df) takes the whole
         ' SS 1 + 9/4 + 25/9 + 49/16 = 9.0903, mean square 3.0301.
         Dim fw As New FitReportWriter2()
         Dim records = Cells(170, 0)
@@ -236,7 +238,9 @@ Public Class FitCorrEntryTests
         records(2).Values(0) = 5
         records(45).Values(0) = 2 : records(42).Values(0) = 1 : records(11).Values(0) = 1
         records(46).Values(0) = 0.01 : records(47).Values(0) = 10 : records(48).Values(0) = 0.1
-        records(50).Values(0) = 20 : records(54).Values(0) = 95 : records(61).Values(0) = 1 : records(58).Values(0) = 1 : records(64).Values(0) = 1 : records(57).Values(0) = 1
+        records(50).Values(0) = 20 : records(54).Values(0) = 95
+        ' The analysis of variance, residual, normality and correlation reports.
+        records(61).Values(0) = 1 : records(58).Values(0) = 1 : records(64).Values(0) = 1 : records(57).Values(0) = 1
         records(66).Values(0) = "" : records(67).Values(0) = "" : records(71).Values(0) = ""
         records(104).Values(0) = "0.0000"
         For i As Integer = 83 To 86
