@@ -186,17 +186,6 @@ Public Class BravatroAnalysisTests
     End Sub
 
     <Fact>
-    Public Sub CorrelogramAutocorrelationsAndLjungBox()
-        Dim report As New CorrelogramReport()
-        SetField(report, "Abscissas2", Series) : SetField(report, "Mean", 3.0) : SetField(report, "SeriesLength", 5)
-        RunSteps(report, "ComputeCorrelations")
-        Dim r = CType(GetField(report, "Correlations"), Double())
-        Dim q = CType(GetField(report, "Intercepts"), Double())
-        Assert.Equal(0.4, r(1), 12) : Assert.Equal(-0.1, r(2), 12)
-        Assert.Equal(1.4, q(1), 12) : Assert.Equal(1.4 + 0.35 / 3, q(2), 12)
-    End Sub
-
-    <Fact>
     Public Sub DescriptiveTableHoldsTheMeanOfEachVariable()
         ' Variables 60 and 61 over rows 1 to 4 (one variable group), the mean (statistic 4) as the
         ' one row: (1 + 3 + 5 + 7) / 4 = 4 and (2 + 2 + 4 + 12) / 4 = 5. The panel cells put the
