@@ -123,8 +123,7 @@ Partial Module BootstrapModule
                     Else
                         Select Case (d.SPL.CF.FPT.RoutineSet)
                             Case 0
-                                ' A plain scatter plot (no fit) carries no fit groups: its counts stay 0.
-                                If d.SPL.CG IsNot Nothing Then e.GroupCount(Group) = d.SPL.CG(Group).NumObs
+                                e.GroupCount(Group) = d.SPL.CG(Group).NumObs
                             Case 2
                                 e.GroupCount(Group) = d.SPL.CF.FPT.NumRows
                             Case 1
