@@ -193,8 +193,8 @@ Public Class DescriptiveEntryTests
         Dim columns As Integer = ReportSettings.SortColumnIndex
         ReportSettings.SortColumnIndex = 100
         ' The tables name the response by its column label.
-        Dim labels() As String = Tolerances.ColumnLabels
-        Tolerances.ColumnLabels = New String(100) {}
+        Dim labels() As String = ReportSettings.ColumnLabels
+        ReportSettings.ColumnLabels = New String(100) {}
         Try
             Using panel As New BRAVATRO.PanelFrm()
                 WithOutputWindow(Sub() WithColumn(77, New Double() {-1, 1, -1, 1}, Sub() WithColumn(78, New Double() {-1, -1, 1, 1}, Sub() WithColumn(79, New Double() {10, 14, 12, 20}, Sub() tb.Run(27, Cells(160), panel)))))
@@ -202,7 +202,7 @@ Public Class DescriptiveEntryTests
             End Using
         Finally
             ReportSettings.SortColumnIndex = columns
-            Tolerances.ColumnLabels = labels
+            ReportSettings.ColumnLabels = labels
         End Try
         ' The effects A, B and AB, in the order of their names.
         Assert.Equal(New String() {"A", "B", "AB"}, CType(GetField(tb, "ColumnNames"), String()).Skip(1).Take(3).ToArray())

@@ -70,7 +70,7 @@ Restart:
                 column = varName
                 If column > Tolerances.MaxColumns Then column = Tolerances.MaxColumns
                 If column < 1 Then column = 1
-                varName = Tolerances.ColumnLabels(column)
+                varName = ReportSettings.ColumnLabels(column)
             End If
             .VarName = varName
             .ConditionType = kind

@@ -221,7 +221,7 @@ Partial Module ExportHelpers
 		'  get put first.
 		' ##############################################################
 		'
-		names = CType(Tolerances.ColumnLabels.Clone, String())
+		names = CType(ReportSettings.ColumnLabels.Clone, String())
 		For column = 1 To columnCount
 			hasOr = False
 			For row = 1 To ToRow

@@ -23,7 +23,7 @@ Partial Friend NotInheritable Class ImportForm
 				Else 'store the unique value labels
 
 					For listIndex = 1 To ReportSettings.SortColumnIndex
-						If UCase(cellText) = ReportSettings.UpperColumnLabels(listIndex) Then
+						If UCase(cellText) = Tolerances.UpperColumnLabels(listIndex) Then
 							foundCount = foundCount + 1
 							labelColumns(foundCount) = listIndex
 							Exit For

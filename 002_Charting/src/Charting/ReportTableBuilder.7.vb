@@ -16,14 +16,14 @@ Partial Friend NotInheritable Class ReportTableBuilder
             ReportPrinter.SetPosition(Chart, 1, 1)
         End With
         Chart.FirstSectionTitle = 1
-        ReportPrinter.WriteTitle(_labels(6) + Tolerances.ColumnLabels(LabelIndex), 0, Chart)
+        ReportPrinter.WriteTitle(_labels(6) + ReportSettings.ColumnLabels(LabelIndex), 0, Chart)
 
         ReportPrinter.AddSection(1, 6, _sectionIndex, Sections)
         ReportPrinter.Commit(Chart)
 
         ReportPrinter.ApplyTabsToSelection(_rulers(2), Chart)
         If Horizon > 0 Then
-            ReportPrinter.WriteCell(ResourceStrings.GetString(910293) & Tolerances.ColumnLabels(Horizon), 0, Chart)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(910293) & ReportSettings.ColumnLabels(Horizon), 0, Chart)
             ReportPrinter.Commit(Chart)
         End If
         ReportPrinter.ApplyTabsToSelection(_rulers(3), Chart)
