@@ -522,6 +522,8 @@ Friend NotInheritable Class ReportBuilder
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         dataRecords = Records
         panel = Frm
+        ' Rulers 1 to 4 (SetRulers sets their stops); nothing else sizes the array.
+        ReDim rulers(4)
         SetRulers()
         RunReport()
     End Sub
