@@ -36,6 +36,7 @@ Public Class Rep5EntryTests
         ReportSettings.LayoutSettings.CurrentCount = 0
         Try
             Using panel As New BRAVATRO.PanelFrm()
+                ReportPrinter.ProcedureForm = panel
                 run(panel)
             End Using
             Return frm.textControl1.Text
@@ -63,5 +64,70 @@ Public Class Rep5EntryTests
         Dim text = ReportText(Sub(panel) rb.Run(84, Cells(10), panel))
         Assert.Contains(StringTable2.GetText(1006058) & vbTab & "-1", text)
         Assert.Contains(vbTab & "0" & vbTab & "-1" & vbTab & "a" & StringTable2.GetText(171998) & "b", text)
+    End Sub
+    <Fact>
+    Public Sub CanonicalCorrelationOfOnePairIsTheirCorrelation()
+        ' x = 1, 2, 3 and y = 1, 3, 2 (columns 50 and 51): deviations -1, 0, 1 and -1, 1, 0 give
+        ' Sxy = 1, Sxx = Syy = 2, r = 1 / 2 = 0.5. With one variable in each set the canonical
+        ' correlation is |r| = 0.5. The variable lists (rows x, y against columns x, y) and the
+        ' tolerance are set up by no fragment, so they are set here.
+        Dim rb As New ReportBuilder3()
+        SetField(rb, "Messages", Texts(100))
+        SetField(rb, "ColumnSpecs", Columns(50, 51, 50, 51)) : SetField(rb, "DataRows", New Object(60) {})
+        SetField(rb, "ModelCount", 3) : SetField(rb, "CandidateCount", 4)
+        SetField(rb, "PredictorCount", 2) : SetField(rb, "ObservationCount", 2)
+        SetField(rb, "OffsetRow", 1) : SetField(rb, "SecondBlockSize", 1)
+        SetField(rb, "Epsilon", 0.0000000001)
+        SetField(rb, "Factors", New StatisticalTypes.FactorType(2) {})
+        WithPairData(Sub() ReportText(Sub(panel) rb.Run(44, Cells(40), panel)))
+        Assert.Equal(0.5, CType(GetField(rb, "_dataValues"), Double())(1), 9)
+    End Sub
+
+    ' Writes x = 1, 2, 3 and y = 1, 3, 2 into columns 50 and 51 for the run, then clears them.
+    Private Shared Sub WithPairData(run As Action)
+        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
+        Dim xs() As Double = {1, 2, 3}, ys() As Double = {1, 3, 2}
+        Try
+            For r As Integer = 1 To 3
+                ExportHelpers.SetCellValueSafe(sheet, r, 50, xs(r - 1))
+                ExportHelpers.SetCellValueSafe(sheet, r, 51, ys(r - 1))
+            Next
+            run()
+        Finally
+            For r As Integer = 1 To 3
+                ExportHelpers.SetCellValueSafe(sheet, r, 50, "")
+                ExportHelpers.SetCellValueSafe(sheet, r, 51, "")
+            Next
+        End Try
+    End Sub
+
+    Private Shared Function Columns(ParamArray varNos() As Integer) As ValueModule.ValueType()
+        Dim specs(varNos.Length) As ValueModule.ValueType
+        For c As Integer = 1 To varNos.Length
+            specs(c).VarNo = varNos(c - 1)
+            specs(c).InternalType = BRAVATRO.Enums._InternalType.Numeric
+        Next
+        Return specs
+    End Function
+
+    <Fact>
+    Public Sub StepwiseFirstStepGivesTheEnteringVariablesT()
+        ' y on x with x = 1, 2, 3 and y = 1, 3, 2: SST = 2, Sxy = 1, Sxx = 2, so x would explain
+        ' 1^2 / 2 = 0.5, leaving 1.5 on 3 - 2 = 1 df: F = 0.5 / 1.5 = 1/3, t = Sqrt(1/3) = 0.5774.
+        ' The empty model's root MSE is Sqrt(2 / 2) = 1. The variable lists are read by no
+        ' fragment, so they are set here.
+        Dim pr As New ProfileReport()
+        SetField(pr, "messages", Texts(100))
+        SetField(pr, "varCount", 1) : SetField(pr, "totalVarCount", 2) : SetField(pr, "depIndex", 2)
+        SetField(pr, "columnIds", New Integer() {0, 50, 51}) : SetField(pr, "valueRecords", Columns(50, 51))
+        SetField(pr, "rowOffset", 2) : SetField(pr, "maxColumn", 60)
+        SetField(pr, "firstRow", 1) : SetField(pr, "lastRow", 3)
+        SetField(pr, "positionMap", New Integer(2) {})
+        SetField(pr, "variableNames", New String() {"", "x", "y"}) : SetField(pr, "columnLabels", New String() {"", "x", "y"})
+        SetField(pr, "probToEnter", 1.0)
+        WithPairData(Sub() ReportText(Sub(panel) pr.Run(61, Cells(10), panel)))
+        Assert.Equal(1.0, CDbl(GetField(pr, "rootMse")), 9)
+        Assert.Equal(Math.Sqrt(1 / 3.0), CDbl(GetField(pr, "maxEnterT")), 9)
+        Assert.Equal(50, CInt(GetField(pr, "optimumVariable")))
     End Sub
 End Class

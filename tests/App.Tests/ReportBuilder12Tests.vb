@@ -1,8 +1,8 @@
 Imports System.Reflection
 Imports Charting
 
-' Response-surface report rows (ReportBuilder12) and stepwise discriminant steps (GridBuilder),
-' run on small figures set straight into their fields.
+' Response-surface report (ReportBuilder12: its entry and its ANOVA rows) and stepwise
+' discriminant steps (GridBuilder), run on small figures set straight into their fields.
 Public Class ReportBuilder12Tests
     Private Shared Sub SetField(target As Object, name As String, value As Object)
         target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(target, value)
@@ -45,6 +45,55 @@ Public Class ReportBuilder12Tests
         Assert.Contains("m52" & vbTab & "2" & vbTab & "12" & vbTab & "6" & vbTab & "3" & vbTab & "0.125" & vbTab & "0.5", text)
         Assert.Contains("m61" & vbTab & "6" & vbTab & "12" & vbTab & "2" & vbTab & vbTab & vbTab & "0.5", text)
         Assert.DoesNotContain("m53", text)
+    End Sub
+
+    <Fact>
+    Public Sub EntryReadsTheVariablesAndSummarizesTheResponse()
+        ' Response y (column 53) = 2, 4, 10, 16, 26 on x (column 52) = 1 to 5: the data summary
+        ' lists each variable's count, mean, minimum and maximum, for y 5, 58 / 5 = 11.6, 2 and 26
+        ' and for x 5, 3, 1 and 5. Records 1 and 2 name the response and the factor; 75 asks for
+        ' the descriptive statistics. The sections built from hidden texts (76, 78) stay off.
+        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
+        ' The read takes 21 record numbers from hidden text 1174222 in three-digit slices; without
+        ' the table its token gives up to 742, so the panel is given that many records.
+        Dim records(800) As PlotData.VariableInfo
+        For i As Integer = 0 To 800
+            records(i).Values = New Object() {0}
+        Next
+        records(1).Values(0) = "53" : records(2).Values(0) = "52" : records(75).Values(0) = 1
+        Dim rb As New ReportBuilder12()
+        Dim texts(99) As String
+        For i As Integer = 0 To 99
+            texts(i) = "m" & i
+        Next
+        SetField(rb, "_messageTexts", texts)
+        Dim frm As New BRAVATRO.OutputFrm(DpiScaler.SizeMode.Normal, 1)
+        frm.StartOutputFrm()
+        Dim previous As BRAVATRO.OutputFrm = ReportSettings.EditorHost
+        Dim columns As Integer = ReportSettings.SortColumnIndex
+        ReportSettings.EditorHost = frm
+        ReportSettings.LayoutSettings.MaxCount = 100
+        ReportSettings.SortColumnIndex = 100
+        Try
+            For r As Integer = 1 To 5
+                ExportHelpers.SetCellValueSafe(sheet, r, 52, r)
+                ExportHelpers.SetCellValueSafe(sheet, r, 53, r * r + (r Mod 2))
+            Next
+            Using panel As New BRAVATRO.PanelFrm()
+                ReportPrinter.ProcedureForm = panel
+                rb.Run(28, records, panel)
+            End Using
+        Finally
+            ReportSettings.EditorHost = previous
+            ReportSettings.SortColumnIndex = columns
+            For r As Integer = 1 To 5
+                ExportHelpers.SetCellValueSafe(sheet, r, 52, "")
+                ExportHelpers.SetCellValueSafe(sheet, r, 53, "")
+            Next
+        End Try
+        Dim text As String = frm.textControl1.Text
+        Assert.Contains(vbTab & "5" & vbTab & "3" & vbTab & "1" & vbTab & "5", text)
+        Assert.Contains(vbTab & "5" & vbTab & "11.6" & vbTab & "2" & vbTab & "26", text)
     End Sub
 
     <Fact>

@@ -1133,14 +1133,20 @@ Friend NotInheritable Class ProfileReport
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         dataRecords = Records
         panel = Frm
-        PrepareSearch()
-        InitializeModel()
+        ' Rulers 1 to 10 (DefineRulers sets their stops); nothing else sizes the array.
+        ReDim rulers(10)
         DefineRulers()
-        LocateOptimum()
+        ' The sums come first: the model's set-up checks them, and the search starts from them
+        ' with the dependent's place (depRow, depCol) that InitializeModel sets.
+        ComputeMoments()
+        If calcSucceeded = 0 Then Exit Sub
+        PrintHeadings()
+        InitializeModel()
+        If setupFailed <> 0 Then Exit Sub
+        PrepareSearch()
         PrintModelTitle()
         RunStep()
-        ComputeMoments()
-        PrintHeadings()
+        LocateOptimum()
     End Sub
 End Class
 End Namespace

@@ -79,6 +79,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 		IntOption93 = GraphItemArray(79).Values(0)
 		IntOption92 = GraphItemArray(80).Values(0)
 
+		ReDim IntArray15(2)
 		IntArray15(1) = GraphItemArray(132).Values(0)
 		IntArray15(2) = GraphItemArray(133).Values(0)
 

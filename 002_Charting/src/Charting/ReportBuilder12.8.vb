@@ -14,6 +14,12 @@ Partial Friend NotInheritable Class ReportBuilder12
 
         IntOption55 = 0
         ReDim IntArray10(21)
+        ' IntArray11(i) is the slot of the pair (i, i): 1, 7, 12, 16, 19, 21. Nothing else sets it,
+        ' and a pair (i, j) reads it for both indexes before the walk reaches (j, j).
+        ReDim IntArray11(6)
+        For _rowIndex = 1 To 6
+            IntArray11(_rowIndex) = (_rowIndex - 1) * (14 - _rowIndex) \ 2 + 1
+        Next _rowIndex
 
         For _rowIndex = 1 To 6
             For IntOption53 = _rowIndex To 6

@@ -2,11 +2,14 @@ Namespace Charting
 Partial Friend NotInheritable Class ReportBuilder12
 
     ''' <summary>
-    ''' The "Data Summary" section WriteReport2 writes first. No file holds it and nothing the
-    ''' callers pass or read tells which figures it lists, so its work cannot be inferred: it is
-    ''' left empty on purpose.
+    ''' The "Data Summary" WriteReport2 writes first, before any section: the report's page title.
+    ''' No other step sets it, and every section's heading (ReportPrinter.PrintReport) prints it.
+    ''' The title is message 1, as in the other reports; the line under it names the response,
+    ''' the last of the variables read (IntArray08(IntOption86) is the dependent).
     ''' </summary>
     Private Sub WriteSummary()
+        HeatTypeValue.PageTitle.Title = _messageTexts(1)
+        HeatTypeValue.PageTitle.Line1b = TextArray07(IntOption86)
     End Sub
 
 End Class

@@ -13,6 +13,9 @@ Friend NotInheritable Partial Class ReportBuilder3
         Call RichTextHelper.AppendNote(OutputPanel.RichTextBox_Notes, Messages(10))
         ' Slot 0 is never used. Values are read from slots 1 to CandidateCount.
         ReDim Coefficients(CandidateCount)
+        ' The means, sums of squares and cross-products below add to these, so each starts at zero.
+        ReDim MeanRow(PredictorCount), ScaleVector(PredictorCount), MeanCol(ObservationCount), SumSquaresCol(ObservationCount)
+        ReDim CrossProducts(ObservationCount, PredictorCount)
         For ModelIndex = 1 To ModelCount
             If ModelIndex Mod 1000 = 0 Then
                 Call AppHelpers.Tick()
