@@ -130,4 +130,71 @@ Public Class Rep5EntryTests
         Assert.Equal(Math.Sqrt(1 / 3.0), CDbl(GetField(pr, "maxEnterT")), 9)
         Assert.Equal(50, CInt(GetField(pr, "optimumVariable")))
     End Sub
+    ' Runs a control chart's entry on three subgroups of three, a row each in columns 40 to 42:
+    ' (1, 2, 3), (2, 4, 6), (3, 3, 6). The chart's settings and variable list come from no
+    ' fragment's read of the panel, so setUp gives them.
+    Private Shared Sub RunOnSubgroups(setUp As Action(Of ValueModule.ValueType()), run As Action(Of BRAVATRO.PanelFrm))
+        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
+        Dim data(,) As Double = {{1, 2, 3}, {2, 4, 6}, {3, 3, 6}}
+        Try
+            For c As Integer = 1 To 3
+                For r As Integer = 1 To 3
+                    ExportHelpers.SetCellValueSafe(sheet, r, 39 + c, data(r - 1, c - 1))
+                Next
+            Next
+            setUp(Columns(40, 41, 42))
+            ReportText(run)
+        Finally
+            For c As Integer = 1 To 3
+                For r As Integer = 1 To 3
+                    ExportHelpers.SetCellValueSafe(sheet, r, 39 + c, "")
+                Next
+            Next
+        End Try
+    End Sub
+
+    Private Shared Function XbarSettings(rangeChart As Integer) As ChartDataModule.QCXbarParmsType
+        Dim p As New ChartDataModule.QCXbarParmsType
+        p.InputType = 1 : p.NumVars = 3 : p.RowStop = 3 : p.PrimaryMult = 3 : p.PrimaryFlag = 1
+        p.RangeChart = rangeChart
+        Return p
+    End Function
+
+    <Fact>
+    Public Sub XbarAndRangeLimitsFromTheMeanRange()
+        ' Means 2, 4, 4 and ranges 2, 4, 3: x-double-bar 10/3, R-bar 3. For n = 3, A2 = 1.023 and
+        ' D4 = 2.574: X-bar limits 10/3 +- 3.069 = 6.402 and 0.264, range upper limit 7.722.
+        Dim chart As New ChartReportBuilder()
+        RunOnSubgroups(Sub(columns)
+                           SetField(chart, "Parameters", XbarSettings(0))
+                           SetField(chart, "Messages", Texts(200))
+                           SetField(chart, "_valueTypesPrimary", columns)
+                           SetField(chart, "LabelVarIndex", 3) : SetField(chart, "_zoneIndex", 42)
+                           SetField(chart, "_batchNumber", 1)
+                       End Sub, Sub(panel) chart.Run(321, Cells(10), panel))
+        Dim p = CType(GetField(chart, "Parameters"), ChartDataModule.QCXbarParmsType)
+        Assert.Equal(10 / 3.0, p.XCenter(1), 9)
+        Assert.Equal(10 / 3.0 + 1.023 * 3, p.xbarUp(1), 2)
+        Assert.Equal(10 / 3.0 - 1.023 * 3, p.xbarLow(1), 2)
+        Assert.Equal(2.574 * 3, p.rbarUp(1), 2)
+    End Sub
+
+    <Fact>
+    Public Sub XbarAndSLimitsFromTheMeanStandardDeviation()
+        ' Standard deviations 1, 2 and Sqrt(3) (for 3, 3, 6: squares 1 + 1 + 4 over 2): s-bar =
+        ' (3 + Sqrt(3)) / 3 = 1.5774. For n = 3, B4 = 2.568 and A3 = 1.954: s upper limit 4.051,
+        ' X-bar upper limit 10/3 + 3.082 = 6.416.
+        Dim chart As New ChartReportBuilder3()
+        RunOnSubgroups(Sub(columns)
+                           SetField(chart, "_chartParams", XbarSettings(1))
+                           SetField(chart, "AxisLabels", Texts(200))
+                           SetField(chart, "ValueRecords", columns)
+                           SetField(chart, "MaxCount", 3) : SetField(chart, "PageNumber", 42)
+                           SetField(chart, "IterationCount", 1)
+                       End Sub, Sub(panel) chart.Run(329, Cells(10), panel))
+        Dim p = CType(GetField(chart, "_chartParams"), ChartDataModule.QCXbarParmsType)
+        Dim sBar As Double = (3 + Math.Sqrt(3)) / 3
+        Assert.Equal(2.568 * sBar, p.sbarUp(1), 2)
+        Assert.Equal(10 / 3.0 + 1.954 * sBar, p.xbarUp(1), 2)
+    End Sub
 End Class
