@@ -197,4 +197,52 @@ Public Class Rep5EntryTests
         Assert.Equal(2.568 * sBar, p.sbarUp(1), 2)
         Assert.Equal(10 / 3.0 + 1.954 * sBar, p.xbarUp(1), 2)
     End Sub
+    <Fact>
+    Public Sub ComparablesAdjustedToTheSubjectAverageInTheSummaryColumn()
+        ' Subject (column 60 set) of size 10 with 3 rooms; comparables priced 100, 125 and 140
+        ' (column 61) with 2, 3 and 4 rooms (column 63, adjusted at 10 a room): adjusted prices
+        ' 100 + 10 = 110, 125 and 140 - 10 = 130, whose mean (summary 2) 365 / 3 = 121.667 goes
+        ' into column 64 on the subject's row. Size (column 62, weight 1) is the feature matched.
+        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
+        Dim data(,) As Object = {{1, "", 10, 3}, {"", 100, 8, 2}, {"", 125, 10, 3}, {"", 140, 12, 4}}
+        Dim records = Cells(500)
+        records(97).Values(0) = 2 : records(95).Values(0) = 1
+        records(1).Values(0) = "60" : records(23).Values(0) = "61"
+        records(25).Values(0) = "62" : records(26).Values(0) = "1"
+        records(201).Values(0) = "63" : records(202).Values(0) = "10"
+        records(84).Values(0) = 3 : records(86).Values(0) = 3 : records(350).Values(0) = "64"
+        records(340).Values(0) = "" : records(343).Values(0) = ""
+        Dim writer As New ReportWriter()
+        ' The report's page title and the shared number formats are set by no fragment.
+        Dim he As New PlotData.HeType
+        he.PageTitle.Title = "Comparables" : he.FirstTopTitle = 1
+        SetField(writer, "Sheet", he)
+        Dim formats() As String = ReportSettings.NumberFormats
+        Dim columns As Integer = ReportSettings.SortColumnIndex
+        ReportSettings.NumberFormats = New String() {"0", "0.0", "0.00", "0.000"}
+        ReportSettings.SortColumnIndex = 100
+        ChartMetafileTests.LoadChartDefaults()
+        Try
+            For r As Integer = 1 To 4
+                For c As Integer = 0 To 3
+                    ExportHelpers.SetCellValueSafe(sheet, r, 60 + c, data(r - 1, c))
+                Next
+            Next
+            ' Under Mono the charts' metafiles are recorded empty, and reading the first one back
+            ' for the report fails (GDI+ out of memory) after the summary is stored.
+            Try
+                ReportText(Sub(panel) writer.Run(371, records, panel))
+            Catch ex As OutOfMemoryException
+            End Try
+            Assert.Equal(365 / 3.0, CDbl(ExportHelpers.GetCellValue(sheet, 1, 64)), 9)
+        Finally
+            ReportSettings.NumberFormats = formats
+            ReportSettings.SortColumnIndex = columns
+            For r As Integer = 1 To 4
+                For c As Integer = 0 To 4
+                    ExportHelpers.SetCellValueSafe(sheet, r, 60 + c, "")
+                Next
+            Next
+        End Try
+    End Sub
 End Class
