@@ -245,4 +245,30 @@ Public Class Rep5EntryTests
             Next
         End Try
     End Sub
+    <Fact>
+    Public Sub ComponentRegressionOfOnePredictorIsItsLeastSquaresLine()
+        ' y on x with x = 1, 2, 3 and y = 1, 3, 2: r = 0.5 and both sums of squares 2, so the one
+        ' component gives the slope 0.5 * Sqrt(2 / 2) = 0.5, the intercept 2 - 0.5 * 2 = 1,
+        ' R^2 = 0.25, and in the table a regression SS of 0.25 * 2 = 0.5 on 1 df. The variable list,
+        ' the components kept, the names and formats and the page title are read by no fragment.
+        Dim factors(2) As StatisticalTypes.FactorType
+        factors(1).Var.VarNo = 50 : factors(2).Var.VarNo = 51
+        Dim he As New PlotData.HeType
+        he.PageTitle.Title = "Components" : he.FirstTopTitle = 1
+        Dim rb As New ReportBuilder15()
+        SetField(rb, "_labels2", Texts(200))
+        SetField(rb, "_variable", 2) : SetField(rb, "_column", 2) : SetField(rb, "_dataCount", 1)
+        SetField(rb, "_pivot", 60) : SetField(rb, "_bottom", 3) : SetField(rb, "_increment", 2)
+        SetField(rb, "_valueRows", Columns(50, 51)) : SetField(rb, "_factors", factors)
+        SetField(rb, "_split", 1) : SetField(rb, "_elementKind", he)
+        SetField(rb, "_rowLabels", New String() {"", "x", "y"})
+        SetField(rb, "_formats", Enumerable.Repeat("0.####", 7).ToArray())
+        Dim text As String = Nothing
+        WithPairData(Sub() text = ReportText(Sub(panel) rb.Run(98, Cells(10), panel)))
+        Dim fit = CType(GetField(rb, "_clusters"), StatTypes.ChartSeries())(1)
+        Assert.Equal(0.5, fit.Coefficients(1), 9)
+        Assert.Equal(1.0, fit.Coefficients(0), 9)
+        Assert.Contains("m19" & vbTab & "1" & vbTab & "0.5" & vbTab & "0.5", text)
+        Assert.Contains("m30" & vbTab & "0.25", text)
+    End Sub
 End Class

@@ -224,6 +224,7 @@ Partial Friend NotInheritable Class ReportBuilder15
         _filePath = StringTable2.GetText(&H7D5DE)
         _fileName = StringTable2.GetText(&H7D5DE)
         ReDim _permutation(_variable)
+        ReDim _ranks(_variable)
 
         For _loopIndex = 1 To _dataCount
             ' Ranks start at 0, so a 0 left after the search means the variable was not found.

@@ -214,6 +214,8 @@ Namespace Charting
         ''' how many components were dropped (_dataCount − _split).
         ''' </summary>
         Private Sub ComputeStatistics()
+            ' One fit per component count, 0.._dataCount; nothing else sizes the list.
+            ReDim _clusters(_dataCount)
             ' These arrays run 0.._dataCount, but the loops here use indices 1.._dataCount only.
             ReDim _clusters(0).StandardizedBetas(_dataCount)
             ReDim _clusters(0).ComponentCoefficients(_dataCount)
@@ -319,6 +321,9 @@ Namespace Charting
         Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
             _items = Records
             _panel = Frm
+            ' Rulers 1 to 9 of the report's tables; no fragment sets their tab stops, so the tables
+            ' keep the document's default tabs.
+            ReDim _rulers(9)
             ComputeStatistics2()
             ValidateVariables()
             If _position = -1 Then Exit Sub
