@@ -271,4 +271,39 @@ Public Class Rep5EntryTests
         Assert.Contains("m19" & vbTab & "1" & vbTab & "0.5" & vbTab & "0.5", text)
         Assert.Contains("m30" & vbTab & "0.25", text)
     End Sub
+    <Fact>
+    Public Sub RidgeConstantShrinksTheStandardizedSlope()
+        ' y on x with x = 1, 2, 3 and y = 1, 3, 2 (r = 0.5, both sums of squares 2), ridge
+        ' constant k = 1: the correlation matrix's one eigenvalue is 1, so the standardized slope
+        ' 0.5 shrinks by 1 / (1 + 1) to 0.25; slope 0.25 * Sqrt(2 / 2) = 0.25, intercept
+        ' 2 - 0.25 * 2 = 1.5, R^2 = 0.25 * 0.5 = 0.125 and a regression SS of 0.125 * 2 = 0.25.
+        ' The variable list, the constants to try, names, formats and page title are read by no
+        ' fragment; the two plots' settings (records 44, 52) are left empty.
+        Dim factors(2) As StatisticalTypes.FactorType
+        factors(1).Var.VarNo = 50 : factors(2).Var.VarNo = 51
+        Dim constants(1) As StatTypes.ChartSeries
+        constants(1).CellValue = 1
+        Dim he As New PlotData.HeType
+        he.PageTitle.Title = "Ridge" : he.FirstTopTitle = 1
+        Dim rb As New ReportBuilder2()
+        SetField(rb, "Labels", Texts(200))
+        SetField(rb, "LastGroupIndex", 2) : SetField(rb, "_lastCellIndex", 60)
+        SetField(rb, "_sampleCount", 3) : SetField(rb, "_dataColumnCount", 2)
+        SetField(rb, "_valueBuffer", Columns(50, 51)) : SetField(rb, "_factors", factors)
+        SetField(rb, "ColumnCount2", 1) : SetField(rb, "ColumnCount", 2)
+        SetField(rb, "ColumnOrder", New Integer(2) {})
+        SetField(rb, "Cells", constants) : SetField(rb, "ItemCount", 1) : SetField(rb, "Values", New Double(1) {})
+        SetField(rb, "ColumnFormats", Enumerable.Repeat("0.####", 10).ToArray())
+        SetField(rb, "GroupLabels", New String() {"", "x", "y"}) : SetField(rb, "Header", he)
+        Dim records = Cells(220)
+        records(44).Values(0) = "" : records(52).Values(0) = ""
+        ChartMetafileTests.LoadChartDefaults()
+        Dim text As String = Nothing
+        WithPairData(Sub() text = ReportText(Sub(panel) rb.Run(97, records, panel)))
+        Dim fit = CType(GetField(rb, "Cells"), StatTypes.ChartSeries())(1)
+        Assert.Equal(0.25, fit.Coefficients(1), 9)
+        Assert.Equal(1.5, fit.Coefficients(0), 9)
+        Assert.Contains("m19" & vbTab & "1" & vbTab & "0.25" & vbTab & "0.25", text)
+        Assert.Contains("m30" & vbTab & "0.125", text)
+    End Sub
 End Class

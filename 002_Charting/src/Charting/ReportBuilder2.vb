@@ -289,6 +289,9 @@ Partial Friend NotInheritable Class ReportBuilder2
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         ResultRows = Records
         _panelForm = Frm
+        ' Rulers 1 to 9 of the report's tables; no fragment sets their tab stops, so the tables
+        ' keep the document's default tabs.
+        ReDim _rulers(9)
         ComputeStatistics()
         ValidateInputs()
         If _resultCode = -1 Then Exit Sub
