@@ -118,7 +118,7 @@ Public Class Rep5EntryTests
         ' fragment, so they are set here.
         Dim pr As New ProfileReport()
         SetField(pr, "messages", Texts(100))
-        SetField(pr, "varCount", 1) : SetField(pr, "totalVarCount", 2) : SetField(pr, "depIndex", 2)
+        SetField(pr, "varCount", 1) : SetField(pr, "totalVarCount", 2)
         SetField(pr, "columnIds", New Integer() {0, 50, 51}) : SetField(pr, "valueRecords", Columns(50, 51))
         SetField(pr, "rowOffset", 2) : SetField(pr, "maxColumn", 60)
         SetField(pr, "firstRow", 1) : SetField(pr, "lastRow", 3)

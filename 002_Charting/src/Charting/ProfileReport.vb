@@ -1140,6 +1140,9 @@ Friend NotInheritable Class ProfileReport
         ' with the dependent's place (depRow, depCol) that InitializeModel sets.
         ComputeMoments()
         If calcSucceeded = 0 Then Exit Sub
+        ' The dependent follows the varCount predictors; InitializeModel places it there before
+        ' PrepareSearch sets the same index again.
+        depIndex = varCount + 1
         PrintHeadings()
         InitializeModel()
         If setupFailed <> 0 Then Exit Sub

@@ -365,7 +365,12 @@ Partial Friend NotInheritable Class ReportBuilder12
         ' the contour plot, drawn when its switch (record 133) is set, takes the fitted terms over
         ' those ranges.
         ComputeRankStatistics()
-        RunContourCalculation()
+        If Len(_errorMessage) = 0 Then RunContourCalculation()
+        ' Too few rows, or term labels that do not parse, end the run the same way.
+        If Len(_errorMessage) > 0 Then
+            RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _errorMessage)
+            Exit Sub
+        End If
         BackSubstitute()
         Run()
         RunAnalysis()
