@@ -1133,14 +1133,23 @@ Friend NotInheritable Class ProfileReport
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         dataRecords = Records
         panel = Frm
-        PrepareSearch()
-        InitializeModel()
+        ' Rulers 1 to 10 (DefineRulers sets their stops); nothing else sizes the array.
+        ReDim rulers(10)
         DefineRulers()
-        LocateOptimum()
+        ' The sums come first: the model's set-up checks them, and the search starts from them
+        ' with the dependent's place (depRow, depCol) that InitializeModel sets.
+        ComputeMoments()
+        If calcSucceeded = 0 Then Exit Sub
+        ' The dependent follows the varCount predictors; InitializeModel places it there before
+        ' PrepareSearch sets the same index again.
+        depIndex = varCount + 1
+        PrintHeadings()
+        InitializeModel()
+        If setupFailed <> 0 Then Exit Sub
+        PrepareSearch()
         PrintModelTitle()
         RunStep()
-        ComputeMoments()
-        PrintHeadings()
+        LocateOptimum()
     End Sub
 End Class
 End Namespace
