@@ -55,7 +55,9 @@ Public Class ControlChartTests
     Public Sub XbarLimitsAreTheGrandMeanPlusMinusA2TimesTheMeanRange()
         ' Means 2, 4, 4 and ranges 2, 4, 3: x-double-bar 10/3, R-bar 3; A2 = 1.023 for n = 3, so
         ' the limits are 10/3 + 3.069 = 6.402 and 10/3 - 3.069 = 0.264. The report's R-chart
-        ' upper limit is D4 * R-bar = (1 + 3 * 0.8884 / 1.6926) * 3 = 7.7238.
+        ' upper limit is D4 * R-bar = (1 + 3 * 0.8884 / 1.6926) * 3 = 7.7238. The entry's second
+        ' level takes level 1's sigma, R-bar / d2 = 3 / 1.6926 = 1.7724, as its given sigma (level 1
+        ' leaves that column at 0, no sigma being given).
         Dim chart As New ChartParameters()
         Dim p As New ChartDataModule.QCXbarParmsType
         p.InputType = 1 : p.NumVars = 3 : p.RowStop = 3 : p.PrimaryMult = 3
@@ -65,14 +67,15 @@ Public Class ControlChartTests
                                        SetField(c, "ValueEntries", SubgroupColumns())
                                        SetField(c, "ReplicationIndex", 3)
                                        SetField(c, "PivotIndex", 42)
-                                       SetField(c, "DegreesOfFreedom", 1)
                                        SetField(c, "MaximumRows", 1)
+                                       SetField(c, "ColumnSpan", 1)
                                    End Sub)
         p = CType(GetField(chart, "_chartParams"), ChartDataModule.QCXbarParmsType)
         Assert.Equal(10 / 3.0, p.XCenter(1), 9)
         Assert.Equal(10 / 3.0 + 1.023 * 3, p.xbarUp(1), 2)
         Assert.Equal(10 / 3.0 - 1.023 * 3, p.xbarLow(1), 2)
         Assert.Contains("7.7237", text)
+        Assert.Equal(3 / 1.6926, CType(GetField(chart, "_sigmaTable"), Double(,))(1, 0), 3)
     End Sub
     <Fact>
     Public Sub CapabilityIndicesUseSigmaFromTheMeanRange()

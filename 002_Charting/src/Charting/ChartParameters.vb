@@ -375,9 +375,15 @@ Partial Friend NotInheritable Class ChartParameters
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         SampleRecords = Records
         _panel = Frm
+        ' The counts of plots written (Ranks(HistogramBins)), read by level 2's sections.
+        ReDim Ranks(2)
         SetReportTitles()
-        BuildChartData()
-        BuildReport()
+        ' Level 1 estimates the limits and reports them; level 2 reuses its tables
+        ' (ScatterWeights, ProbabilityMatrix) to draw the charts and report the exceptions.
+        For DegreesOfFreedom = 1 To 2
+            BuildChartData()
+            BuildReport()
+        Next
         FillSubgroupStatistics()
     End Sub
 
