@@ -96,7 +96,6 @@ Public Class ControlChartTests
         Dim text = RunEntry(analyzer, Sub(a)
                                           SetField(a, "_chartParams", p)
                                           SetField(a, "_captions", Enumerable.Repeat("", 201).ToArray())
-                                          SetField(a, "_levelCount", 1)
                                           SetField(a, "_alpha", 0.05)
                                       End Sub)
         p = CType(GetField(analyzer, "_chartParams"), ChartDataModule.QCXbarParmsType)

@@ -366,14 +366,17 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
         ' The counts of plots written, by kind (1 control charts, 2 histograms).
         ReDim _codeArray(2)
         FillReportHeader()
-        ComputeChartData()
-        RecalculateXbarAndRange()
-        ' The trimming passes work on one segment (_segmentIndex) at a time.
-        For _segmentIndex = 1 To _segmentCount2
-            ComputeLimits()
+        ' Level 1 estimates the limits and reports them; level 2 reuses its tables (_initialXbar,
+        ' _initialMeans) to draw the charts (its report holds the plots) and report the segments.
+        For _levelCount = 1 To 2
+            ComputeChartData()
+            ' The trimming passes work on one segment (_segmentIndex) at a time.
+            For _segmentIndex = 1 To _segmentCount2
+                ComputeLimits()
+            Next
+            BuildReport3()
         Next
-        BuildReport3()
-        RenderCharts()
+        RecalculateXbarAndRange()
     End Sub
 
     ''' <summary>The exceptions section of the current segment (ControlChartHelpers.WriteRunExceptions).</summary>

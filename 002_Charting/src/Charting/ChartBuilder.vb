@@ -342,9 +342,15 @@ Partial Friend NotInheritable Class ChartBuilder
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         _axisSettings = Records
         _panelForm = Frm
+        ' The counts of plots written, by kind, read by level 2's sections.
+        ReDim _labelIndices(2)
         SetReportHeader()
-        ComputeControlLimits()
-        BuildReport()
+        ' Level 1 estimates the limits and reports them; level 2 reuses its tables to draw the
+        ' charts and report the exceptions.
+        For _iterationLimit = 1 To 2
+            ComputeControlLimits()
+            BuildReport()
+        Next
         ComputeXbarStatistics()
     End Sub
 

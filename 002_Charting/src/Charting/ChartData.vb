@@ -367,9 +367,15 @@ Partial Friend NotInheritable Class ChartData
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         _axisSets = Records
         _panel = Frm
+        ' The counts of plots written, by kind, read by level 2's sections.
+        ReDim _chartIndexes(2)
         SetReportTitles()
-        BuildChart()
-        BuildReport()
+        ' Level 1 estimates the limits and reports them; level 2 reuses its tables to draw the
+        ' charts and report the exceptions.
+        For _chartType2 = 1 To 2
+            BuildChart()
+            BuildReport()
+        Next
         UpdateSubgroupValues()
     End Sub
 End Class

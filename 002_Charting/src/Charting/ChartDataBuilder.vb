@@ -383,9 +383,15 @@ Namespace Charting
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         _chartSegments = Records
         _panel = Frm
+        ' The counts of plots written, by kind, read by level 2's sections.
+        ReDim _groupIndices(2)
         SetPresentationTitles()
-        BuildChartData()
-        BuildReport2()
+        ' Level 1 estimates the limits and reports them; level 2 reuses its tables to draw the
+        ' charts and report the exceptions.
+        For _reportMode = 1 To 2
+            BuildChartData()
+            BuildReport2()
+        Next
         UpdateXbarValues()
     End Sub
 

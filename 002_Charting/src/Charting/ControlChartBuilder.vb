@@ -364,14 +364,17 @@ Namespace Charting
         ' The counts of plots written, by kind (1 control charts, 2 histograms).
         ReDim SectionIndices(2)
         SetReportHeader()
-        BuildChartData()
-        UpdateXbarValues()
-        ' The trimming passes work on one segment (Phase) at a time.
-        For Phase = 1 To EndColumn
-            RunAnalysis()
+        ' Level 1 estimates the limits and reports them; level 2 reuses its tables (BaseValues,
+        ' BaseMeans) to draw the charts (its report holds the plots) and report the phases.
+        For Version = 1 To 2
+            BuildChartData()
+            ' The trimming passes work on one segment (Phase) at a time.
+            For Phase = 1 To EndColumn
+                RunAnalysis()
+            Next
+            RenderReport()
         Next
-        RenderReport()
-        RenderCharts()
+        UpdateXbarValues()
     End Sub
     ''' <summary>How the calculation rows were chosen (CalcRows.Method): 0 all (as charted), 1 a row
     ''' range, 2 all, 3 the last N, 4 a list, 5 segments; the last two use the first and last point's rows.</summary>

@@ -352,9 +352,15 @@ Partial Friend NotInheritable Class ControlChartBuilder2
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         _dataItems = Records
         _panelForm = Frm
+        ' The counts of plots written, by kind, read by level 2's sections.
+        ReDim _dataIndices(2)
         SetTitleLines()
-        BuildChart()
-        BuildReport()
+        ' Level 1 estimates the limits and reports them; level 2 reuses its tables to draw the
+        ' charts and report the exceptions.
+        For _modeIndex = 1 To 2
+            BuildChart()
+            BuildReport()
+        Next
         FillXbarValues()
     End Sub
 End Class

@@ -321,9 +321,15 @@ Partial Friend NotInheritable Class ControlChartCalculator
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         ControlCharts = Records
         _panelForm = Frm
+        ' The counts of plots written, by kind, read by level 2's sections.
+        ReDim Counts(2)
         SetTitleBlock()
-        Build2()
-        BuildReportPages()
+        ' Level 1 estimates the limits and reports them; level 2 reuses its tables to draw the
+        ' charts and report the exceptions.
+        For Level = 1 To 2
+            Build2()
+            BuildReportPages()
+        Next
         ComputeSubgroupStatistics()
     End Sub
 
