@@ -256,7 +256,6 @@ Public Class DescriptiveEntryTests
         SetField(xbar, "_focusIndex", 3)
         SetField(xbar, "_dataStart", 100)
         SetField(xbar, "_columnLabels", Texts(200))
-        SetField(xbar, "_passMode", 1)
         ' Sigma estimated from the mean range (column 1 of the sigma estimates).
         SetField(xbar, "_limitMode", 1)
         Using panel As New BRAVATRO.PanelFrm()

@@ -170,7 +170,6 @@ Public Class Rep5EntryTests
                            SetField(chart, "Messages", Texts(200))
                            SetField(chart, "_valueTypesPrimary", columns)
                            SetField(chart, "LabelVarIndex", 3) : SetField(chart, "_zoneIndex", 42)
-                           SetField(chart, "_batchNumber", 1)
                        End Sub, Sub(panel) chart.Run(321, Cells(10), panel))
         Dim p = CType(GetField(chart, "Parameters"), ChartDataModule.QCXbarParmsType)
         Assert.Equal(10 / 3.0, p.XCenter(1), 9)
@@ -183,19 +182,20 @@ Public Class Rep5EntryTests
     Public Sub XbarAndSLimitsFromTheMeanStandardDeviation()
         ' Standard deviations 1, 2 and Sqrt(3) (for 3, 3, 6: squares 1 + 1 + 4 over 2): s-bar =
         ' (3 + Sqrt(3)) / 3 = 1.5774. For n = 3, B4 = 2.568 and A3 = 1.954: s upper limit 4.051,
-        ' X-bar upper limit 10/3 + 3.082 = 6.416.
+        ' X-bar upper limit 10/3 + 3.082 = 6.416. The entry's second level takes level 1's sigma,
+        ' s-bar / c4 = 1.5774 / 0.8862 = 1.780, as its given sigma (level 1 leaves that column at 0).
         Dim chart As New ChartReportBuilder3()
         RunOnSubgroups(Sub(columns)
                            SetField(chart, "_chartParams", XbarSettings(1))
                            SetField(chart, "AxisLabels", Texts(200))
                            SetField(chart, "ValueRecords", columns)
                            SetField(chart, "MaxCount", 3) : SetField(chart, "PageNumber", 42)
-                           SetField(chart, "IterationCount", 1)
                        End Sub, Sub(panel) chart.Run(329, Cells(10), panel))
         Dim p = CType(GetField(chart, "_chartParams"), ChartDataModule.QCXbarParmsType)
         Dim sBar As Double = (3 + Math.Sqrt(3)) / 3
         Assert.Equal(2.568 * sBar, p.sbarUp(1), 2)
         Assert.Equal(10 / 3.0 + 1.954 * sBar, p.xbarUp(1), 2)
+        Assert.Equal(sBar / 0.8862, CType(GetField(chart, "OffsetMatrix"), Double(,))(1, 0), 3)
     End Sub
     <Fact>
     Public Sub ComparablesAdjustedToTheSubjectAverageInTheSummaryColumn()

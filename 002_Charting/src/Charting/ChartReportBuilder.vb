@@ -361,9 +361,15 @@ Namespace Charting
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         SubgroupRecords = Records
         Panel = Frm
+        ' The counts of plots written, by kind, read by level 2's sections.
+        ReDim GroupCounts(2)
         SetReportTitles()
-        BuildXbarChartData()
-        BuildReport()
+        ' Level 1 estimates the limits and reports them; level 2 reuses its tables
+        ' (_correlationMatrix, _matrixD) to draw the charts and report the exceptions.
+        For _batchNumber = 1 To 2
+            BuildXbarChartData()
+            BuildReport()
+        Next
         FillXbarValues()
     End Sub
 

@@ -685,9 +685,15 @@ Partial Friend NotInheritable Class ChartReportBuilder3
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         GridCells = Records
         _panel = Frm
+        ' The counts of plots written, by kind, read by level 2's sections.
+        ReDim PointIndices(2)
         SetPttTitleLines()
-        BuildChartData()
-        BuildReport()
+        ' Level 1 estimates the limits and reports them; level 2 reuses its tables (ScaleMatrix,
+        ' Lattice) to draw the charts and report the exceptions.
+        For IterationCount = 1 To 2
+            BuildChartData()
+            BuildReport()
+        Next
         FillChartColumns()
     End Sub
 

@@ -403,10 +403,16 @@ Partial Friend NotInheritable Class ReportBuilder13
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         _channels = Records
         _panel = Frm
+        ' The counts of plots written, by kind (1 charts, 2 histograms), read by level 2's notes.
+        ReDim _colorIndices(2)
         SetReportTitles()
-        CalculateXbarChart()
-        BuildChartNotes()
-        RunHistogramCalculation()
+        ' Level 1 estimates the limits and reports the segments; level 2 reuses its tables
+        ' (_smoothedGrid, _pairMatrix) to draw the histograms (its notes hold them) and write the
+        ' sections.
+        For _passMode = 1 To 2
+            CalculateXbarChart()
+            BuildChartNotes()
+        Next
         CalculateSubgroupStatistics()
     End Sub
 End Class
