@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports Charting
 
 ' Ridge regression (ReportBuilder2), principal components regression (ReportBuilder15) and K-means
@@ -7,18 +6,6 @@ Imports Charting
 ' Data of the regressions: x = 1, 2, 3 and y = 1, 3, 2: means 2 and 2, sums of squares 2 and 2,
 ' cross product 1, so r = 0.5; least squares gives y = 1 + 0.5 x with R-squared 0.25.
 Public Class BiasedRegressionKMeansTests
-    Private Shared Sub SetField(target As Object, name As String, value As Object)
-        target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(target, value)
-    End Sub
-
-    Private Shared Function GetField(target As Object, name As String) As Object
-        Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
-    End Function
-
-    Private Shared Sub RunStep(target As Object, name As String)
-        target.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, Nothing)
-    End Sub
-
     <Fact>
     Public Sub RidgeShrinksTheStandardizedSlopeByOnePlusK()
         ' One predictor (eigenvalue 1): with k = 1 the standardized slope is r / (1 + k) = 0.25, in

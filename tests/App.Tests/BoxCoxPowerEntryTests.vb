@@ -1,28 +1,11 @@
-Imports System.Reflection
 Imports Charting
 
 ' Procedures run from the entry PanelFrm.RunProcedure calls (Run(ProcIdNum, Records, panel)):
 ' the Box-Cox λ of a regression (302) and the one-proportion sample size (375).
 <Collection("Chart defaults")>
 Public Class BoxCoxPowerEntryTests
-    Private Shared Sub SetField(target As Object, name As String, value As Object)
-        target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(target, value)
-    End Sub
-
-    Private Shared Function GetField(target As Object, name As String) As Object
-        Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
-    End Function
-
     Private Shared Function Create(name As String) As Object
         Return Activator.CreateInstance(GetType(ReportSettings).Assembly.GetType(name), True)
-    End Function
-
-    Private Shared Function Records() As PlotData.VariableInfo()
-        Dim r(70) As PlotData.VariableInfo
-        For i As Integer = 0 To 70
-            r(i).Values = New Object() {0}
-        Next
-        Return r
     End Function
 
     <Fact>
@@ -44,7 +27,7 @@ Public Class BoxCoxPowerEntryTests
                 ExportHelpers.SetCellValueSafe(sheet, r, 61, 2 ^ xs(r - 1))
             Next
             Using panel As New BRAVATRO.PanelFrm()
-                bc.GetType().GetMethod("Run").Invoke(bc, New Object() {302, Records(), panel})
+                bc.GetType().GetMethod("Run").Invoke(bc, New Object() {302, Cells(70), panel})
             End Using
         Finally
             For r As Integer = 1 To 4
@@ -85,7 +68,7 @@ Public Class BoxCoxPowerEntryTests
         ReportSettings.LayoutSettings.MaxCount = 100
         Try
             Using panel As New BRAVATRO.PanelFrm()
-                ps.GetType().GetMethod("Run").Invoke(ps, New Object() {375, Records(), panel})
+                ps.GetType().GetMethod("Run").Invoke(ps, New Object() {375, Cells(70), panel})
             End Using
         Finally
             ReportSettings.EditorHost = previous

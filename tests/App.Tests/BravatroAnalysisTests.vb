@@ -1,31 +1,8 @@
-Imports System.Reflection
 Imports Charting
 
 ' The BRAVATRO analyses run from the entry PanelFrm.RunProcedure calls (Run(ProcIdNum, Records,
 ' panel)), behind its licence check: the records are the panel's input cells, typed here.
 Public Class BravatroAnalysisTests
-    Private Shared Function Cells(count As Integer) As PlotData.VariableInfo()
-        Dim records(count) As PlotData.VariableInfo
-        For i As Integer = 0 To count
-            records(i).Values = New Object() {0}
-        Next
-        Return records
-    End Function
-
-    Private Shared Function GetField(target As Object, name As String) As Object
-        Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
-    End Function
-
-    Private Shared Sub SetField(target As Object, name As String, value As Object)
-        target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(target, value)
-    End Sub
-
-    Private Shared Sub RunSteps(target As Object, ParamArray names() As String)
-        For Each name In names
-            target.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, Type.EmptyTypes, Nothing).Invoke(target, Nothing)
-        Next
-    End Sub
-
     <Fact>
     Public Sub TwoProportionZStatisticOfTheEnteredTable()
         ' Group 1: 30 of 50, group 2: 20 of 50. Pooled p = 0.5, SE = Sqrt(0.25 * 2 / 50) = 0.1,
@@ -42,7 +19,7 @@ Public Class BravatroAnalysisTests
             SetField(analysis, "_cellRows", records)
             SetField(analysis, "_bootOptions", New Network.BootType With {.NAlphas = 1, .Alpha = New Double(1) {}})
             SetField(analysis, "_panel", panel)
-            RunSteps(analysis, "LoadInputs", "ComputeProportions", "UpdateOutputs")
+            RunStep(analysis, "LoadInputs", "ComputeProportions", "UpdateOutputs")
         End Using
         Dim options = CType(GetField(analysis, "_options"), Statistics.AnalysisInput)
         Assert.Equal(2.0, options.m_Chi_Sq.Lower, 9)
@@ -51,34 +28,6 @@ Public Class BravatroAnalysisTests
 
     Private Shared Function Record(ParamArray values() As Double) As Context.DataRecord2
         Return New Context.DataRecord2 With {.Values = values, .X = values}
-    End Function
-
-    Private Shared Function Report(title As String) As PlotData.HeType
-        Dim he As New PlotData.HeType
-        he.PageTitle.Title = title
-        he.FirstTopTitle = 1
-        Return he
-    End Function
-
-    Private Shared Function ReportText(run As Action(Of BRAVATRO.PanelFrm)) As String
-        Dim frm As New BRAVATRO.OutputFrm(DpiScaler.SizeMode.Normal, 1)
-        frm.StartOutputFrm()
-        Dim previous As BRAVATRO.OutputFrm = ReportSettings.EditorHost
-        ReportSettings.EditorHost = frm
-        ' The output window sets the lines per table (ReportPrinter.ConfigureOutputForm); 0 would
-        ' never end a page.
-        ReportSettings.LayoutSettings.MaxCount = 100
-        ' A new document: its first heading starts a page with the report title.
-        ReportSettings.LayoutSettings.CurrentCount = 0
-        Try
-            Using panel As New BRAVATRO.PanelFrm()
-                run(panel)
-            End Using
-            Return frm.textControl1.Text
-        Finally
-            ReportSettings.EditorHost = previous
-            frm.Dispose()
-        End Try
     End Function
 
     <Fact>

@@ -1,22 +1,9 @@
-Imports System.Reflection
 Imports System.Linq
 Imports Charting
 
 ' The panel set-up of these two procedures (their messages and inputs) is in no file, so the
 ' tests set those inputs and run the procedure's entry or its own steps.
 Public Class CombinatorialBoxPlot2Tests
-    Private Shared Sub SetField(target As Object, name As String, value As Object)
-        target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(target, value)
-    End Sub
-
-    Private Shared Function GetField(target As Object, name As String) As Object
-        Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
-    End Function
-
-    Private Shared Sub RunStep(target As Object, name As String)
-        target.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, Nothing)
-    End Sub
-
     <Fact>
     Public Sub IndependenceFitOfATwoByTwoTableGivesThePearsonChiSquare()
         ' Through the entry: rows of columns 83 and 84 (the two factors, date levels) with their

@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports System.Linq
 Imports Charting
 
@@ -6,34 +5,14 @@ Imports Charting
 ' file, so the tests give a procedure its parameters and run it from its entry (Run) on data in
 ' the data window, with the output window borrowed for its report.
 Public Class ControlChartTests
-    Private Shared Sub SetField(target As Object, name As String, value As Object)
-        target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(target, value)
-    End Sub
-
-    Private Shared Function GetField(target As Object, name As String) As Object
-        Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
-    End Function
-
     ' Runs the procedure's entry with the fields set by setup and returns the report's text.
     Private Shared Function RunEntry(target As Object, setup As Action(Of Object)) As String
-        Dim frm As New BRAVATRO.OutputFrm(DpiScaler.SizeMode.Normal, 1)
-        frm.StartOutputFrm()
-        Dim previous As BRAVATRO.OutputFrm = ReportSettings.EditorHost
-        ReportSettings.EditorHost = frm
-        ReportSettings.LayoutSettings.MaxCount = 100
-        ReportSettings.LayoutSettings.CurrentCount = 0
         Dim records(203) As PlotData.VariableInfo
-        Try
-            Using panel As New BRAVATRO.PanelFrm()
-                setup(target)
-                SetField(target, "_rulers", New PlotData.RulerType(20) {})
-                CallByName(target, "Run", CallType.Method, 1, records, panel)
-            End Using
-            Return frm.textControl1.Text
-        Finally
-            ReportSettings.EditorHost = previous
-            frm.Dispose()
-        End Try
+        Return ReportText(Sub(panel)
+                              setup(target)
+                              SetField(target, "_rulers", New PlotData.RulerType(20) {})
+                              CallByName(target, "Run", CallType.Method, 1, records, panel)
+                          End Sub)
     End Function
 
     ' Three subgroups of three, one a row in columns 40 to 42: (1, 2, 3), (2, 4, 6), (3, 3, 6).

@@ -32,10 +32,7 @@ Public Class CountRegressionFitTests
         t.GetField("_rowCount", Hidden).SetValue(geo, 4)
         t.GetField("_iterationLimit", Hidden).SetValue(geo, 63)
 
-        Dim records(900) As PlotData.VariableInfo
-        For i As Integer = 0 To 900
-            records(i).Values = New Object() {0}
-        Next
+        Dim records = Cells(900)
         Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
         Dim xs() As Double = {0, 0, 1, 1}
         Dim ys() As Double = {0, 4, 1, 11}

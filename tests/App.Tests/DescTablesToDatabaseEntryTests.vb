@@ -29,10 +29,7 @@ Public Class DescTablesToDatabaseEntryTests
         field("FirstRow").SetValue(d, 1) : field("LastRow").SetValue(d, 4) : field("MaxRecords").SetValue(d, 4)
         field("NumGroups").SetValue(d, 2)
 
-        Dim records(200) As PlotData.VariableInfo
-        For i As Integer = 0 To 200
-            records(i).Values = New Object() {0}
-        Next
+        Dim records = Cells(200)
         Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
         Dim values() As Double = {1, 3, 5, 9}
         Try

@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports Charting
 
 ' The descriptive procedures run from the entry PanelFrm.RunProcedure calls (Run(ProcIdNum,
@@ -6,68 +5,6 @@ Imports Charting
 ' an input (the variable, the rows, the message table), the test sets that field.
 <Collection("Chart defaults")>
 Public Class DescriptiveEntryTests
-    Private Shared Function Cells(count As Integer) As PlotData.VariableInfo()
-        Dim records(count) As PlotData.VariableInfo
-        For i As Integer = 0 To count
-            records(i).Values = New Object() {0}
-        Next
-        Return records
-    End Function
-
-    Private Shared Sub SetField(target As Object, name As String, value As Object)
-        target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(target, value)
-    End Sub
-
-    Private Shared Function GetField(target As Object, name As String) As Object
-        Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
-    End Function
-
-    Private Shared Function Texts(count As Integer) As String()
-        Dim t(count) As String
-        For i As Integer = 0 To count
-            t(i) = "m" & i
-        Next
-        Return t
-    End Function
-
-    ' Writes the values into rows 1.. of a data-window column, runs the action, then clears them.
-    Private Shared Sub WithColumn(column As Integer, values() As Double, run As Action)
-        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
-        Try
-            For r As Integer = 1 To values.Length
-                ExportHelpers.SetCellValueSafe(sheet, r, column, values(r - 1))
-            Next
-            run()
-        Finally
-            For r As Integer = 1 To values.Length
-                ExportHelpers.SetCellValueSafe(sheet, r, column, "")
-            Next
-        End Try
-    End Sub
-
-    Private Shared Function Report(title As String) As PlotData.HeType
-        Dim he As New PlotData.HeType
-        he.PageTitle.Title = title
-        he.FirstTopTitle = 1
-        Return he
-    End Function
-
-    ' Runs the action with a fresh output window as the report's target.
-    Private Shared Sub WithOutputWindow(run As Action)
-        Dim frm As New BRAVATRO.OutputFrm(DpiScaler.SizeMode.Normal, 1)
-        frm.StartOutputFrm()
-        Dim previous As BRAVATRO.OutputFrm = ReportSettings.EditorHost
-        ReportSettings.EditorHost = frm
-        ReportSettings.LayoutSettings.MaxCount = 100
-        ReportSettings.LayoutSettings.CurrentCount = 0
-        Try
-            run()
-        Finally
-            ReportSettings.EditorHost = previous
-            frm.Dispose()
-        End Try
-    End Sub
-
     <Fact>
     Public Sub OneColumnGivesTheHandMeanAndStandardDeviation()
         ' 2, 4, 4, 4, 5, 5, 7, 9: sum 40, mean 5; squared deviations 9+1+1+1+0+0+4+16 = 32,

@@ -1,25 +1,8 @@
-Imports System.Reflection
 Imports Charting
 
 ' The fitting, correlation and clustering procedures run from the entry PanelFrm.RunProcedure
 ' calls (Run(ProcIdNum, Records, panel)), behind its licence check, on a few rows of the data window.
 Public Class FitCorrEntryTests
-    Private Shared Function Cells(count As Integer, blank As Object) As PlotData.VariableInfo()
-        Dim records(count) As PlotData.VariableInfo
-        For i As Integer = 0 To count
-            records(i).Values = New Object() {blank}
-        Next
-        Return records
-    End Function
-
-    Private Shared Sub SetField(target As Object, name As String, value As Object)
-        target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(target, value)
-    End Sub
-
-    Private Shared Function GetField(target As Object, name As String) As Object
-        Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
-    End Function
-
     ' Puts the columns into the data window from column 60 on, runs the procedure with an
     ' output window, and empties the columns again; gives the report's text.
     Private Shared Function WithSheet(columns()() As Object, run As Action(Of BRAVATRO.PanelFrm)) As String
@@ -63,14 +46,6 @@ Public Class FitCorrEntryTests
                 Next
             Next
         End Try
-    End Function
-
-    ' A new report: its first heading starts a page with the title.
-    Private Shared Function Report(title As String) As PlotData.HeType
-        Dim he As New PlotData.HeType
-        he.PageTitle.Title = title
-        he.FirstTopTitle = 1
-        Return he
     End Function
 
     <Fact>

@@ -2,14 +2,6 @@ Imports Charting
 
 <Collection("Chart defaults")>
 Public Class LaunchersTests
-    Private Shared Sub SetField(target As Object, name As String, value As Object)
-        target.GetType().GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(target, value)
-    End Sub
-
-    Private Shared Function GetField(target As Object, name As String) As Object
-        Return target.GetType().GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(target)
-    End Function
-
     ' The late-bound report window RunPieChart writes its note into.
     Public Class NotesHolder
         Public Property RichTextBox1 As New System.Windows.Forms.RichTextBox

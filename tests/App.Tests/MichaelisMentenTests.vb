@@ -4,29 +4,18 @@ Imports Charting
 ' The Michaelis-Menten fit (procedure 306): the class reads its panel and the data window, then
 ' fits each group. Exact data from Vmax = 10 and Km = 2, y = 10 x / (2 + x).
 Public Class MichaelisMentenTests
-    Private Shared Function Member(target As Object, name As String) As FieldInfo
-        Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance)
-    End Function
-
-    Private Shared Sub RunStep(target As Object, name As String)
-        target.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, Type.EmptyTypes, Nothing).Invoke(target, Nothing)
-    End Sub
-
     ' Reads the panel and the sheet (x = 1, 2, 4, 8 with y = 10/3, 5, 20/3, 8) and fits.
     Private Shared Function FittedExactRates() As BRAVATRO.MichaelisMenten
         Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
         Dim xs() As Double = {1, 2, 4, 8}
-        Dim records(160) As PlotData.VariableInfo
-        For i As Integer = 0 To 160
-            records(i).Values = New Object() {""}
-        Next
+        Dim records = Cells(160, "")
         records(1).Values(0) = "61" : records(3).Values(0) = "60"
         ' Transform list entry 5 is form 6, the values unchanged; flag 0 takes the default
         ' bounds and start of both parameters.
         records(2).Values(0) = 5 : records(4).Values(0) = 5
         records(151).Values(0) = 0 : records(155).Values(0) = 0
         Dim mm As New BRAVATRO.MichaelisMenten()
-        Member(mm, "FieldTable").SetValue(mm, records)
+        SetField(mm, "FieldTable", records)
         ' Variables are named by column number up to the sheet's column count.
         Dim columns As Integer = ReportSettings.SortColumnIndex
         ReportSettings.SortColumnIndex = 100
@@ -35,8 +24,7 @@ Public Class MichaelisMentenTests
                 ExportHelpers.SetCellValueSafe(sheet, r, 60, xs(r - 1))
                 ExportHelpers.SetCellValueSafe(sheet, r, 61, 10 * xs(r - 1) / (2 + xs(r - 1)))
             Next
-            RunStep(mm, "ReadInputs")
-            RunStep(mm, "ReadData")
+            RunStep(mm, "ReadInputs", "ReadData")
         Finally
             ReportSettings.SortColumnIndex = columns
             For r As Integer = 1 To 4
@@ -46,9 +34,9 @@ Public Class MichaelisMentenTests
         End Try
         ' The parameter rows are matched to the model by the letters A and B, which are hidden
         ' strings (2624 and 2604); the table is not here, so the letters are put in.
-        Dim cf = CType(Member(mm, "CF").GetValue(mm), CurveFit.CFitType)
+        Dim cf = CType(GetField(mm, "CF"), CurveFit.CFitType)
         cf.Bound(1).Parm = "A" : cf.Bound(2).Parm = "B"
-        Member(mm, "CF").SetValue(mm, cf)
+        SetField(mm, "CF", cf)
         RunStep(mm, "FitGroups")
         Return mm
     End Function
@@ -59,8 +47,8 @@ Public Class MichaelisMentenTests
         ' estimate is Km 2 and Vmax 10 with no error (MMCnt 4), and the least-squares search ends
         ' at the same Vmax and Km.
         Dim mm = FittedExactRates()
-        Dim cf = CType(Member(mm, "CF").GetValue(mm), CurveFit.CFitType)
-        Dim cg = CType(Member(mm, "CG").GetValue(mm), CurveFit.CFGroupType())
+        Dim cf = CType(GetField(mm, "CF"), CurveFit.CFitType)
+        Dim cg = CType(GetField(mm, "CG"), CurveFit.CFGroupType())
         Assert.Equal(1, cf.NGrps)
         Assert.Equal(4, cg(1).NumObs)
         Assert.Equal(2.0, cg(1).Km, 9)
@@ -77,12 +65,12 @@ Public Class MichaelisMentenTests
         frm.StartOutputFrm()
         Dim previous As BRAVATRO.OutputFrm = ReportSettings.EditorHost
         ReportSettings.EditorHost = frm
-        Dim cf = CType(Member(mm, "CF").GetValue(mm), CurveFit.CFitType)
+        Dim cf = CType(GetField(mm, "CF"), CurveFit.CFitType)
         cf.FmtB = "0.000"
         Dim rulers(3) As PlotData.RulerType
         Dim he As New PlotData.HeType
         he.PageTitle.Title = "Michaelis-Menten" : he.FirstTopTitle = 1
-        Dim args() As Object = {&H14, 1, cf, Member(mm, "CG").GetValue(mm), he, rulers}
+        Dim args() As Object = {&H14, 1, cf, GetField(mm, "CG"), he, rulers}
         ' The section names the Y variable by its label in the sheet's label list.
         Dim labels() As String = ReportSettings.ColumnLabels
         ReportSettings.ColumnLabels = New String(100) {}

@@ -1,17 +1,8 @@
-Imports System.Reflection
 Imports Charting
 
 ' The network analyses run from their entries on arcs in the data window. No file says which
 ' panel cells name the node, size and supply columns or the two end nodes, so the tests set them.
 Public Class NetworkAnalysesTests
-    Private Shared Sub SetField(target As Object, name As String, value As Object)
-        target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(target, value)
-    End Sub
-
-    Private Shared Function GetField(target As Object, name As String) As Object
-        Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
-    End Function
-
     Private Shared Function Arc(fromNode As Integer, toNode As Integer, size As Double) As Network.Arc
         Return New Network.Arc With {.FromNode = fromNode, .ToNode = toNode, .StartNode = fromNode, .EndNode = toNode, .Capacity = size, .Distance = size}
     End Function
@@ -30,13 +21,6 @@ Public Class NetworkAnalysesTests
         Dim f As New StatisticalTypes.FactorType
         f.Var.VarNo = varNo : f.Var.DataType = ValueModule.DataKind.Date2
         Return f
-    End Function
-
-    ' The report heading (no file sets the title of these reports).
-    Private Shared Function Heading(title As String) As PlotData.HeType
-        Dim he As New PlotData.HeType
-        he.PageTitle.Title = title : he.FirstTopTitle = 1
-        Return he
     End Function
 
     Private Shared Sub RunOnArcs(run As Action, sizes() As Double)
@@ -77,7 +61,7 @@ Public Class NetworkAnalysesTests
         SetField(model, "Arcs", 5)
         SetField(model, "FromNode", 1)
         SetField(model, "ToNode", 4)
-        SetField(model, "Section2", Heading("Maximum flow"))
+        SetField(model, "Section2", Report("Maximum flow"))
         RunOnArcs(Sub()
                       Using panel As New BRAVATRO.PanelFrm()
                           model.Run(368, New PlotData.VariableInfo(10) {}, panel)
@@ -98,7 +82,7 @@ Public Class NetworkAnalysesTests
         SetField(route, "EndRes", 5)
         SetField(route, "StartNode", 1)
         SetField(route, "EndNode", 4)
-        SetField(route, "Section2", Heading("Shortest route"))
+        SetField(route, "Section2", Report("Shortest route"))
         RunOnArcs(Sub()
                       Using panel As New BRAVATRO.PanelFrm()
                           route.Run(367, New PlotData.VariableInfo(10) {}, panel)
@@ -117,7 +101,7 @@ Public Class NetworkAnalysesTests
         SetField(model, "KVarCost", 62)
         SetField(model, "KVarFrom", 63)
         SetField(model, "KVarCap", 64)
-        SetField(model, "Section2", Heading("Transshipment"))
+        SetField(model, "Section2", Report("Transshipment"))
         Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
         Try
             ExportHelpers.SetCellValueSafe(sheet, 1, 63, Node(1)) : ExportHelpers.SetCellValueSafe(sheet, 1, 64, 3)

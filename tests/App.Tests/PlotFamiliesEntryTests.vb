@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports Charting
 
 ' The plot procedures run from the entry PanelFrm.RunProcedure calls (behind its licence check).
@@ -6,22 +5,6 @@ Imports Charting
 ' step that computes them would leave them.
 <Collection("Chart defaults")>
 Public Class PlotFamiliesEntryTests
-    Private Shared Sub SetField(target As Object, name As String, value As Object)
-        target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(target, value)
-    End Sub
-
-    Private Shared Function GetField(target As Object, name As String) As Object
-        Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
-    End Function
-
-    Private Shared Function Cells(count As Integer) As PlotData.VariableInfo()
-        Dim records(count) As PlotData.VariableInfo
-        For i As Integer = 0 To count
-            records(i).Values = New Object() {0}
-        Next
-        Return records
-    End Function
-
     Private Shared Sub DeleteFiles(files() As String)
         If files Is Nothing Then Return
         For Each f In files

@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports System.Linq
 Imports Charting
 
@@ -6,44 +5,13 @@ Imports Charting
 ' panel)), behind its licence check. Where no fragment reads an input from the panel or the data
 ' window, the test sets that field before the run.
 Public Class Rep5EntryTests
-    Private Shared Function Cells(count As Integer) As PlotData.VariableInfo()
-        Dim records(count) As PlotData.VariableInfo
-        For i As Integer = 0 To count
-            records(i).Values = New Object() {0}
-        Next
-        Return records
-    End Function
-
-    Private Shared Sub SetField(target As Object, name As String, value As Object)
-        target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(target, value)
-    End Sub
-
-    Private Shared Function GetField(target As Object, name As String) As Object
-        Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
-    End Function
-
-    Private Shared Function Texts(count As Integer) As String()
-        Return Enumerable.Range(0, count + 1).Select(Function(i) "m" & i).ToArray()
-    End Function
-
-    ' Runs the entry with a fresh output window and returns the report's text.
+    ' Runs the entry with a fresh output window, the panel as the printer's procedure form, and
+    ' returns the report's text.
     Private Shared Function ReportText(run As Action(Of BRAVATRO.PanelFrm)) As String
-        Dim frm As New BRAVATRO.OutputFrm(DpiScaler.SizeMode.Normal, 1)
-        frm.StartOutputFrm()
-        Dim previous As BRAVATRO.OutputFrm = ReportSettings.EditorHost
-        ReportSettings.EditorHost = frm
-        ReportSettings.LayoutSettings.MaxCount = 100
-        ReportSettings.LayoutSettings.CurrentCount = 0
-        Try
-            Using panel As New BRAVATRO.PanelFrm()
-                ReportPrinter.ProcedureForm = panel
-                run(panel)
-            End Using
-            Return frm.textControl1.Text
-        Finally
-            ReportSettings.EditorHost = previous
-            frm.Dispose()
-        End Try
+        Return TestReflection.ReportText(Sub(panel)
+                                             ReportPrinter.ProcedureForm = panel
+                                             run(panel)
+                                         End Sub)
     End Function
 
     <Fact>
@@ -85,20 +53,7 @@ Public Class Rep5EntryTests
 
     ' Writes x = 1, 2, 3 and y = 1, 3, 2 into columns 50 and 51 for the run, then clears them.
     Private Shared Sub WithPairData(run As Action)
-        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
-        Dim xs() As Double = {1, 2, 3}, ys() As Double = {1, 3, 2}
-        Try
-            For r As Integer = 1 To 3
-                ExportHelpers.SetCellValueSafe(sheet, r, 50, xs(r - 1))
-                ExportHelpers.SetCellValueSafe(sheet, r, 51, ys(r - 1))
-            Next
-            run()
-        Finally
-            For r As Integer = 1 To 3
-                ExportHelpers.SetCellValueSafe(sheet, r, 50, "")
-                ExportHelpers.SetCellValueSafe(sheet, r, 51, "")
-            Next
-        End Try
+        WithColumn(50, New Double() {1, 2, 3}, Sub() WithColumn(51, New Double() {1, 3, 2}, run))
     End Sub
 
     Private Shared Function Columns(ParamArray varNos() As Integer) As ValueModule.ValueType()

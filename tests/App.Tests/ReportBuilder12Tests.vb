@@ -1,21 +1,8 @@
-Imports System.Reflection
 Imports Charting
 
 ' Response-surface report (ReportBuilder12: its entry and its ANOVA rows) and stepwise
 ' discriminant steps (GridBuilder), run on small figures set straight into their fields.
 Public Class ReportBuilder12Tests
-    Private Shared Sub SetField(target As Object, name As String, value As Object)
-        target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(target, value)
-    End Sub
-
-    Private Shared Function GetField(target As Object, name As String) As Object
-        Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
-    End Function
-
-    Private Shared Sub RunStep(target As Object, name As String)
-        target.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, Nothing)
-    End Sub
-
     <Fact>
     Public Sub AnovaRowsTestTermsAgainstTheResidualAndSkipEmptyKinds()
         ' Linear terms: SS 12 on 2 df, residual mean square 2 on 6 df, total SS 24. MS 6, F 3,
@@ -25,11 +12,7 @@ Public Class ReportBuilder12Tests
         frm.StartOutputFrm()
         ReportSettings.EditorHost = frm
         Dim rb As New ReportBuilder12()
-        Dim texts(99) As String
-        For i As Integer = 0 To 99
-            texts(i) = "m" & i
-        Next
-        SetField(rb, "_messageTexts", texts)
+        SetField(rb, "_messageTexts", Texts(99))
         SetField(rb, "HeatTypeValue", New PlotData.HeType With {.FirstSectionTitle = 1})
         SetField(rb, "IntOption91", 2)
         SetField(rb, "RealOption47", 12.0)
@@ -56,17 +39,10 @@ Public Class ReportBuilder12Tests
         Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
         ' The read takes 21 record numbers from hidden text 1174222 in three-digit slices; without
         ' the table its token gives up to 742, so the panel is given that many records.
-        Dim records(800) As PlotData.VariableInfo
-        For i As Integer = 0 To 800
-            records(i).Values = New Object() {0}
-        Next
+        Dim records = Cells(800)
         records(1).Values(0) = "53" : records(2).Values(0) = "52" : records(75).Values(0) = 1
         Dim rb As New ReportBuilder12()
-        Dim texts(99) As String
-        For i As Integer = 0 To 99
-            texts(i) = "m" & i
-        Next
-        SetField(rb, "_messageTexts", texts)
+        SetField(rb, "_messageTexts", Texts(99))
         Dim frm As New BRAVATRO.OutputFrm(DpiScaler.SizeMode.Normal, 1)
         frm.StartOutputFrm()
         Dim previous As BRAVATRO.OutputFrm = ReportSettings.EditorHost

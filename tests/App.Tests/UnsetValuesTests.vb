@@ -1,18 +1,9 @@
-Imports System.Reflection
 Imports Charting
 
 ' Values that the code reads and that the fragments left unset: the Box-Cox λ search, the notes box
 ' the plot dialog writes to.
 <Collection("Chart defaults")>
 Public Class UnsetValuesTests
-    Private Shared Sub SetField(target As Object, name As String, value As Object)
-        target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(target, value)
-    End Sub
-
-    Private Shared Function GetField(target As Object, name As String) As Object
-        Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
-    End Function
-
     <Fact>
     Public Sub BoxCoxLambdaOfValuesSymmetricInTheLogIsZero()
         ' Procedure 301 from its entry: one Y column 1/4, 1/2, 2, 4 in the data window. Geometric
@@ -28,10 +19,7 @@ Public Class UnsetValuesTests
         SetField(bc, "NumYVars", 1) : SetField(bc, "OrigVarNum", New Integer() {0, 60})
         SetField(bc, "LambdaLow", -2.0) : SetField(bc, "LambdaHigh", 2.0) : SetField(bc, "StepNum", 20)
         SetField(bc, "NumIterations", 60) : SetField(bc, "ToleranceBC", 0.0001) : SetField(bc, "DeltaPercent", 95.0)
-        Dim records(70) As PlotData.VariableInfo
-        For i As Integer = 0 To 70
-            records(i).Values = New Object() {0}
-        Next
+        Dim records = Cells(70)
         Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
         Dim xs() As Double = {4, 0.5, 2, 0.25}
         Try
