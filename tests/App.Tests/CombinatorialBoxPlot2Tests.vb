@@ -44,19 +44,9 @@ Public Class CombinatorialBoxPlot2Tests
         Dim document As New PlotData.HeType
         document.PageTitle.Title = "Log-linear models" : document.FirstTopTitle = 1
         SetField(c, "_document", document)
-        Dim frm As New BRAVATRO.OutputFrm(DpiScaler.SizeMode.Normal, 1)
-        frm.StartOutputFrm()
-        Dim previous As BRAVATRO.OutputFrm = ReportSettings.EditorHost
-        ReportSettings.EditorHost = frm
-        ReportSettings.LayoutSettings.MaxCount = 100
-        ReportSettings.LayoutSettings.CurrentCount = 0
         Try
-            Using panel As New BRAVATRO.PanelFrm()
-                c.Run(3, Nothing, panel)
-            End Using
+            ReportText(Sub(panel) c.Run(3, Nothing, panel))
         Finally
-            ReportSettings.EditorHost = previous
-            frm.Dispose()
             For r As Integer = 1 To 4
                 For col As Integer = 83 To 85
                     ExportHelpers.SetCellValueSafe(sheet, r, col, "")

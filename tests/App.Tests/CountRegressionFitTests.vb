@@ -33,32 +33,8 @@ Public Class CountRegressionFitTests
         t.GetField("_iterationLimit", Hidden).SetValue(geo, 63)
 
         Dim records = Cells(900)
-        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
-        Dim xs() As Double = {0, 0, 1, 1}
-        Dim ys() As Double = {0, 4, 1, 11}
-        Dim frm As New BRAVATRO.OutputFrm(DpiScaler.SizeMode.Normal, 1)
-        frm.StartOutputFrm()
-        Dim previous As BRAVATRO.OutputFrm = ReportSettings.EditorHost
-        ReportSettings.EditorHost = frm
-        ReportSettings.LayoutSettings.MaxCount = 100
-        ReportSettings.LayoutSettings.CurrentCount = 0
-        Try
-            For r As Integer = 1 To 4
-                ExportHelpers.SetCellValueSafe(sheet, r, 62, xs(r - 1))
-                ExportHelpers.SetCellValueSafe(sheet, r, 63, ys(r - 1))
-            Next
-            Using panel As New BRAVATRO.PanelFrm()
-                geo.Run(384, records, panel)
-            End Using
-        Finally
-            ReportSettings.EditorHost = previous
-            For r As Integer = 1 To 4
-                ExportHelpers.SetCellValueSafe(sheet, r, 62, "")
-                ExportHelpers.SetCellValueSafe(sheet, r, 63, "")
-            Next
-        End Try
-        Dim text = frm.textControl1.Text
-        frm.Dispose()
+        Dim text As String = Nothing
+        WithColumn(62, New Double() {0, 0, 1, 1}, Sub() WithColumn(63, New Double() {0, 4, 1, 11}, Sub() text = ReportText(Sub(panel) geo.Run(384, records, panel))))
         Dim model = CType(t.GetField("_subModel", Hidden).GetValue(geo), BRAVATRO.GeoRegCode.GeoSubModelType)
         Assert.Equal(Math.Log(2), model.Beta(1), 6)
         Assert.Equal(Math.Log(3), model.Beta(2), 6)

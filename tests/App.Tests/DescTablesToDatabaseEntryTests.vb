@@ -30,20 +30,11 @@ Public Class DescTablesToDatabaseEntryTests
         field("NumGroups").SetValue(d, 2)
 
         Dim records = Cells(200)
-        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
-        Dim values() As Double = {1, 3, 5, 9}
-        Try
-            For r As Integer = 1 To 4
-                ExportHelpers.SetCellValueSafe(sheet, r, 64, values(r - 1))
-            Next
-            Using panel As New BRAVATRO.PanelFrm()
-                d.Run(397, records, panel)
-            End Using
-        Finally
-            For r As Integer = 1 To 4
-                ExportHelpers.SetCellValueSafe(sheet, r, 64, "")
-            Next
-        End Try
+        WithColumn(64, New Double() {1, 3, 5, 9}, Sub()
+                                                       Using panel As New BRAVATRO.PanelFrm()
+                                                           d.Run(397, records, panel)
+                                                       End Using
+                                                   End Sub)
         Dim tables = CType(field("ColumnTables").GetValue(d), ResultTypes.TableData())
         Assert.Equal("Mean", tables(1).RowLabels(1))
         Assert.Equal(2.0, CDbl(tables(1).Cells(1, 1).Value), 12)

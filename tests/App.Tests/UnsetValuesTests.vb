@@ -20,20 +20,11 @@ Public Class UnsetValuesTests
         SetField(bc, "LambdaLow", -2.0) : SetField(bc, "LambdaHigh", 2.0) : SetField(bc, "StepNum", 20)
         SetField(bc, "NumIterations", 60) : SetField(bc, "ToleranceBC", 0.0001) : SetField(bc, "DeltaPercent", 95.0)
         Dim records = Cells(70)
-        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
-        Dim xs() As Double = {4, 0.5, 2, 0.25}
-        Try
-            For r As Integer = 1 To 4
-                ExportHelpers.SetCellValueSafe(sheet, r, 60, xs(r - 1))
-            Next
-            Using panel As New BRAVATRO.PanelFrm()
-                type.GetMethod("Run").Invoke(bc, New Object() {301, records, panel})
-            End Using
-        Finally
-            For r As Integer = 1 To 4
-                ExportHelpers.SetCellValueSafe(sheet, r, 60, "")
-            Next
-        End Try
+        WithColumn(60, New Double() {4, 0.5, 2, 0.25}, Sub()
+                                                            Using panel As New BRAVATRO.PanelFrm()
+                                                                type.GetMethod("Run").Invoke(bc, New Object() {301, records, panel})
+                                                            End Using
+                                                        End Sub)
         Dim table = CType(GetField(bc, "BoxCoxVal"), StatisticalTypes.BoxCoxType())
         Assert.Equal(21, CInt(GetField(bc, "JBC")))
         Assert.Equal(24, table.Length - 1)
