@@ -346,9 +346,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _weightSeries() As Double
     Dim _expectedArray() As Double
     Dim _observedValue As Double
-    ' The inner edges (in sigma units) of the capability bins 2 to 7, as the capability step counts
-    ' a value into bin Int(z * 100 + 550) \ 100: bin k holds z from k - 5.5 to k - 4.5.
-    Dim _deviationArray() As Double = {0, 0, -2.5, -1.5, -0.5, 0.5, 1.5, 2.5}
+    ' The inner edges of the capability bins (ControlChartHelpers.CapabilityBinEdges).
+    Dim _deviationArray() As Double = ControlChartHelpers.CapabilityBinEdges()
     Dim _chiSquare As Double
     Dim _dfValue As Double
     Dim _pValue As Double

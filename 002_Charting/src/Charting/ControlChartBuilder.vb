@@ -338,9 +338,8 @@ Namespace Charting
 		Private Amplitudes() As Double
 		Private Phases() As Double
 		Private Wavelength As Double
-		' The inner edges (in sigma units) of the capability bins 2 to 7, as the capability step counts
-		' a value into bin Int(z * 100 + 550) \ 100: bin k holds z from k - 5.5 to k - 4.5.
-		Private Harmonics() As Double = {0, 0, -2.5, -1.5, -0.5, 0.5, 1.5, 2.5}
+		' The inner edges of the capability bins (ControlChartHelpers.CapabilityBinEdges).
+		Private Harmonics() As Double = ControlChartHelpers.CapabilityBinEdges()
 		Private Omega As Double
 		Private Kappa As Double
 		Private Phi As Double

@@ -98,6 +98,15 @@ Namespace Charting
         End Sub
 
         ''' <summary>
+        ''' The inner edges (in sigma units) of the capability bins 2 to 7, in slots 2 to 7: the
+        ''' capability steps count a value into bin Int(z * 100 + 550) \ 100, so bin k holds z from
+        ''' k - 5.5 to k - 4.5.
+        ''' </summary>
+        Public Function CapabilityBinEdges() As Double()
+            Return New Double() {0, 0, -2.5, -1.5, -0.5, 0.5, 1.5, 2.5}
+        End Function
+
+        ''' <summary>
         ''' True when row lies in a segment of the calculation rows or of the chart rows (set by
         ''' ComputeRowRange): the rows between the segments of a row list are not read. Once the
         ''' subgroup steps have kept the data-row spans in rFirstHold/RLastHold (and turned rFirst/RLast

@@ -369,9 +369,8 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _lowerBounds() As Double
     Private _upperBounds() As Double
     Private _medianValue As Double
-    ' The inner edges (in sigma units) of the capability bins 2 to 7, as ComputeCapability counts
-    ' a value into bin Int(z * 100 + 550) \ 100: bin k holds z from k - 5.5 to k - 4.5.
-    Private _sortedValues() As Double = {0, 0, -2.5, -1.5, -0.5, 0.5, 1.5, 2.5}
+    ' The inner edges of the capability bins (ControlChartHelpers.CapabilityBinEdges).
+    Private _sortedValues() As Double = ControlChartHelpers.CapabilityBinEdges()
     Private _rangeLow As Double
     Private _rangeHigh As Double
     Private _bandwidth As Double
