@@ -354,19 +354,13 @@ Partial Friend NotInheritable Class ReportBuilder12
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         GraphItemArray = Records
         _panelForm = Frm
-        ' The panel's settings and the variables are read first; a failed check ends the run with
-        ' its message in the notes.
+        ' The panel's settings and the variables are read first. The data pass (rows used, each
+        ' variable's range) comes before the fit that sums them, and the contour plot, drawn when
+        ' its switch (record 133) is set, takes the fitted terms over those ranges. A failed check,
+        ' too few rows or term labels that do not parse end the run with the message in the notes.
         LoadNotesForRow(ProcIdNum)
-        If Len(_errorMessage) > 0 Then
-            RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _errorMessage)
-            Exit Sub
-        End If
-        ' The data pass (rows used, each variable's range) comes before the fit that sums them, and
-        ' the contour plot, drawn when its switch (record 133) is set, takes the fitted terms over
-        ' those ranges.
-        ComputeRankStatistics()
+        If Len(_errorMessage) = 0 Then ComputeRankStatistics()
         If Len(_errorMessage) = 0 Then RunContourCalculation()
-        ' Too few rows, or term labels that do not parse, end the run the same way.
         If Len(_errorMessage) > 0 Then
             RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _errorMessage)
             Exit Sub
