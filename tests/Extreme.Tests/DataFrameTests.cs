@@ -76,5 +76,23 @@ namespace Extreme.Tests
             Assert.Equal(30.0, xr[2]);
             Assert.Equal(3.0, join.GetColumn("x_l")[2]);
         }
+
+        [Fact]
+        public void InnerAndOuterJoinOnTheRowKeys()
+        {
+            // Keys {10, 20, 30} with {20, 30, 40}: inner keeps 20 and 30, outer all four keys.
+            var left = new DataFrame<long, string>();
+            left["a"] = Vector<double>.Create<long>(new[] { 1.0, 2.0, 3.0 }, Index.Create(new long[] { 10, 20, 30 }));
+            var right = new DataFrame<long, string>();
+            right["b"] = Vector<double>.Create<long>(new[] { 20.0, 30.0, 40.0 }, Index.Create(new long[] { 20, 30, 40 }));
+            var inner = left.JoinOnIndexWith(right, JoinType.Inner, k => k, k => k);
+            Assert.Equal(new long[] { 20, 30 }, inner.RowIndex);
+            Assert.Equal(new[] { 2.0, 3.0 }, inner.GetColumn("a"));
+            Assert.Equal(new[] { 20.0, 30.0 }, inner.GetColumn("b"));
+            var outer = left.JoinOnIndexWith(right, JoinType.Outer, k => k, k => k);
+            Assert.Equal(new long[] { 10, 20, 30, 40 }, outer.RowIndex);
+            Assert.Equal(new[] { 1.0, 2.0, 3.0, double.NaN }, outer.GetColumn("a"));
+            Assert.Equal(new[] { double.NaN, 20.0, 30.0, 40.0 }, outer.GetColumn("b"));
+        }
     }
 }

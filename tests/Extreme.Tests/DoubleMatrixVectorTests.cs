@@ -59,5 +59,16 @@ namespace Extreme.Tests
             Assert.Equal(3.0, v[0]);
             Assert.Equal(5.0, v.Norm());
         }
+
+        [Fact]
+        public void InverseOfA2x2WithARowInterchange()
+        {
+            // inv([1 2; 3 4]) = [-2 1; 1.5 -0.5]; the LU pivots on row 2.
+            var inv = Matrix.Create(new double[,] { { 1, 2 }, { 3, 4 } }).GetInverse();
+            Assert.Equal(-2.0, inv[0, 0], 12);
+            Assert.Equal(1.0, inv[0, 1], 12);
+            Assert.Equal(1.5, inv[1, 0], 12);
+            Assert.Equal(-0.5, inv[1, 1], 12);
+        }
     }
 }

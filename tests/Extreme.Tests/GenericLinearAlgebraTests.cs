@@ -42,5 +42,17 @@ namespace Extreme.Tests
             Assert.Equal(2.0, x[1], 12);
             Assert.Equal(2.0, x[2], 12);
         }
+
+        [Fact]
+        public void GenericSparseSolveGivesTheDenseSolution()
+        {
+            // [4 1 0; 1 3 1; 0 1 2] x = [1 2 3], by the generic sparse and the double dense solve.
+            var a = Matrix<double>.CreateSparse(3, 3,
+                new[] { 0, 1, 0, 1, 2, 1, 2 }, new[] { 0, 0, 1, 1, 1, 2, 2 }, new double[] { 4, 1, 1, 3, 1, 1, 2 });
+            var x = a.Solve(Vector<double>.Create(1.0, 2.0, 3.0));
+            var dense = Matrix.Create(new double[,] { { 4, 1, 0 }, { 1, 3, 1 }, { 0, 1, 2 } }).Solve(Vector.Create(1.0, 2.0, 3.0));
+            for (int i = 0; i < 3; i++)
+                Assert.Equal(dense[i], x[i], 12);
+        }
     }
 }

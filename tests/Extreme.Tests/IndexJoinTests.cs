@@ -20,8 +20,8 @@ namespace Extreme.Tests
         {
             var join = JoinTable<string>.Create(new[] { "a", "b", "c" }, new[] { "c", "a", "d" }, JoinType.Inner);
             Assert.Equal(new[] { "c", "a" }, join.Index);
-            Assert.Equal(new[] { 1, -1, 0 }, join.LeftMap);
-            Assert.Equal(new[] { 0, 1, -1 }, join.RightMap);
+            Assert.Equal(new[] { 2, 0 }, join.LeftMap);
+            Assert.Equal(new[] { 0, 1 }, join.RightMap);
         }
 
         [Fact]

@@ -153,9 +153,13 @@ namespace Extreme.Collections
             // Both lists feed one lookup, so the union index holds left's keys first and then keys
             // found only in right. The bool arguments say whether missing values are left out.
             var indexer = new ExactIndex<T>();
-            joinTable.leftMap = indexer.CreateIndexes(left, false);
-            joinTable.rightMap = indexer.CreateIndexes(right, true);
+            indexer.CreateIndexes(left, false);
+            indexer.CreateIndexes(right, true);
             joinTable.index = indexer.GetCompactRepresentation(true);
+            // As in Left and Right, each map gives for every result row its row on that side, -1
+            // where that side lacks the key.
+            joinTable.leftMap = Extreme.Collections.Index.Create(left).Lookup(joinTable.index);
+            joinTable.rightMap = Extreme.Collections.Index.Create(right).Lookup(joinTable.index);
 
             return joinTable;
         }
@@ -174,7 +178,6 @@ namespace Extreme.Collections
             var leftIndex = left as Index<T> ??
                 Extreme.Collections.Index.Create(left);
             var count1 = right.Count;
-            var rightMap = new int[count1];
             var indexer = new ExactIndex<T>();
 
             for (int i = 0; i < count1; i++)
@@ -182,24 +185,15 @@ namespace Extreme.Collections
                 var v = right[i];
                 var k = leftIndex.Lookup(v);
 
-                // Right keys that are also in left get a slot in the new index, in right's order,
-                // and the other right rows map to -1.
+                // Right keys that are also in left get a slot in the new index, in right's order.
                 if (k >= 0)
-                    rightMap[i] = indexer.Lookup(v, false);
-                else
-                    rightMap[i] = -1;
+                    indexer.Lookup(v, false);
             }
 
             var newIndex = indexer.GetCompactRepresentation(true);
-            var mapNew = new int[left.Count];
-            // The loop runs over leftIndex.Length while mapNew is sized left.Count; the two are
-            // equal when Index.Create keeps every element. Left keys missing from right get what
-            // newIndex.Lookup returns for a missing key.
-            for (int i = 0; i < leftIndex.Length; i++)
-                mapNew[i] = newIndex.Lookup(left[i]);
-
-            joinTable.leftMap = mapNew;
-            joinTable.rightMap = rightMap;
+            // As in Left and Right, each map gives for every result row its row on that side.
+            joinTable.leftMap = leftIndex.Lookup(newIndex);
+            joinTable.rightMap = Extreme.Collections.Index.Create(right).Lookup(newIndex);
             joinTable.index = newIndex;
 
             return joinTable;

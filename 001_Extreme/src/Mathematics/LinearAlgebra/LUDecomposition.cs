@@ -123,10 +123,10 @@ namespace Extreme.Mathematics.LinearAlgebra
             if (IsSingular())
                 throw new MatrixSingularException();
             DenseMatrix result = overwrite ? rightHandSide : rightHandSide.ToDenseMatrix();
-            rowPermutation.Apply((IPermutable)result);
+            result.PermuteRows(rowPermutation);
             lowerTriangularFactor.Solve(result, true);
             upperTriangularFactor.Solve(result, true);
-            columnPermutation.ApplyInverse((IPermutable)result);
+            result.PermuteRows(columnPermutation.GetInverse());
             return result;
         }
 
@@ -158,10 +158,10 @@ namespace Extreme.Mathematics.LinearAlgebra
             if (IsSingular())
                 throw new MatrixSingularException();
             DenseMatrix result = overwrite ? rightHandSide : rightHandSide.ToDenseMatrix();
-            columnPermutation.Apply((IPermutable)result);
+            result.PermuteRows(columnPermutation);
             upperTriangularFactor.SolveTranspose(result, true);
             lowerTriangularFactor.SolveTranspose(result, true);
-            rowPermutation.ApplyInverse((IPermutable)result);
+            result.PermuteRows(rowPermutation.GetInverse());
             return result;
         }
 

@@ -122,7 +122,7 @@ namespace Extreme.Mathematics.LinearAlgebra
                 for (int i = 0; i < n; i++)
                     x[i, j] = y[i, j];
             TrimmedUpper().Solve(x, true);
-            columnPermutation.ApplyInverse((IPermutable)x);
+            x.PermuteRows(columnPermutation.GetInverse());
             return x;
         }
 
@@ -149,7 +149,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             if (IsSingular())
                 throw new MatrixSingularException();
             DenseMatrix y = overwrite ? rightHandSide : rightHandSide.ToDenseMatrix();
-            columnPermutation.Apply((IPermutable)y);
+            y.PermuteRows(columnPermutation);
             TrimmedUpper().SolveTranspose(y, true);
             return orthogonalFactor.Multiply(y).ToDenseMatrix();
         }

@@ -19,7 +19,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
     /// </remarks>
     /// <threadsafety static="true" instance="false" />
     public class GenericSparseLinearAlgebraOperations<T> :
-        SparseLinearAlgebraOperations<T, Complex<T>>
+        SparseLinearAlgebraOperations<T, Complex<T>>, ISparseLinearAlgebraOperations<T>
     {
         /// <summary>
         /// Set only through SetCoreProvider. While it is null, every public operation runs the
