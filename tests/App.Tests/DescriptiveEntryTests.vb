@@ -176,10 +176,11 @@ Public Class DescriptiveEntryTests
     End Sub
 
     <Fact>
-    Public Sub XbarChartLimitsOfThreeSubgroups()
+    Public Sub XbarChartLimitsOfThreeSubgroups_InputsNoFileReads()
         ' Subgroups (rows) (1, 2, 3), (2, 4, 6), (3, 3, 6): means 2, 4, 4 and ranges 2, 4, 3, so
         ' x-double-bar 10/3 and R-bar 3; with A2 = 1.023 for n = 3 the upper limit is
-        ' 10/3 + 1.023 * 3.
+        ' 10/3 + 1.023 * 3. The chart's settings and variables are read by no file (id 330's layout
+        ' is in none), so they are set here.
         Dim xbar As New ReportBuilder13()
         Dim p As New ChartDataModule.QCXbarParmsType
         p.InputType = 1 : p.NumVars = 3 : p.RowStop = 3 : p.PrimaryMult = 3 : p.PrimaryFlag = 1
@@ -192,9 +193,6 @@ Public Class DescriptiveEntryTests
         SetField(xbar, "_valueItems", columns)
         SetField(xbar, "_focusIndex", 3)
         SetField(xbar, "_dataStart", 100)
-        SetField(xbar, "_columnLabels", Texts(200))
-        ' Sigma estimated from the mean range (column 1 of the sigma estimates).
-        SetField(xbar, "_limitMode", 1)
         Using panel As New BRAVATRO.PanelFrm()
             WithColumn(81, New Double() {1, 2, 3}, Sub() WithColumn(82, New Double() {2, 4, 3}, Sub() WithColumn(83, New Double() {3, 6, 6}, Sub() xbar.Run(330, Cells(250), panel))))
         End Using

@@ -87,7 +87,7 @@ Public Class Rep5EntryTests
     End Sub
     ' Runs a control chart's entry on three subgroups of three, a row each in columns 40 to 42:
     ' (1, 2, 3), (2, 4, 6), (3, 3, 6). The chart's settings and variable list come from no
-    ' fragment's read of the panel, so setUp gives them.
+    ' fragment's read of the panel (ids 321 and 329: their layouts are in no file), so setUp gives them.
     Private Shared Sub RunOnSubgroups(setUp As Action(Of ValueModule.ValueType()), run As Action(Of BRAVATRO.PanelFrm))
         Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
         Dim data(,) As Double = {{1, 2, 3}, {2, 4, 6}, {3, 3, 6}}
@@ -116,13 +116,12 @@ Public Class Rep5EntryTests
     End Function
 
     <Fact>
-    Public Sub XbarAndRangeLimitsFromTheMeanRange()
+    Public Sub XbarAndRangeLimitsFromTheMeanRange_InputsNoFileReads()
         ' Means 2, 4, 4 and ranges 2, 4, 3: x-double-bar 10/3, R-bar 3. For n = 3, A2 = 1.023 and
         ' D4 = 2.574: X-bar limits 10/3 +- 3.069 = 6.402 and 0.264, range upper limit 7.722.
         Dim chart As New ChartReportBuilder()
         RunOnSubgroups(Sub(columns)
                            SetField(chart, "Parameters", XbarSettings(0))
-                           SetField(chart, "Messages", Texts(200))
                            SetField(chart, "_valueTypesPrimary", columns)
                            SetField(chart, "LabelVarIndex", 3) : SetField(chart, "_zoneIndex", 42)
                        End Sub, Sub(panel) chart.Run(321, Cells(10), panel))
@@ -134,7 +133,7 @@ Public Class Rep5EntryTests
     End Sub
 
     <Fact>
-    Public Sub XbarAndSLimitsFromTheMeanStandardDeviation()
+    Public Sub XbarAndSLimitsFromTheMeanStandardDeviation_InputsNoFileReads()
         ' Standard deviations 1, 2 and Sqrt(3) (for 3, 3, 6: squares 1 + 1 + 4 over 2): s-bar =
         ' (3 + Sqrt(3)) / 3 = 1.5774. For n = 3, B4 = 2.568 and A3 = 1.954: s upper limit 4.051,
         ' X-bar upper limit 10/3 + 3.082 = 6.416. The entry's second level takes level 1's sigma,
@@ -142,7 +141,6 @@ Public Class Rep5EntryTests
         Dim chart As New ChartReportBuilder3()
         RunOnSubgroups(Sub(columns)
                            SetField(chart, "_chartParams", XbarSettings(1))
-                           SetField(chart, "AxisLabels", Texts(200))
                            SetField(chart, "ValueRecords", columns)
                            SetField(chart, "MaxCount", 3) : SetField(chart, "PageNumber", 42)
                        End Sub, Sub(panel) chart.Run(329, Cells(10), panel))

@@ -362,6 +362,10 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         _chartRecords = Records
         _panelForm = Frm
+        ' The notes' texts are the code's label table (LookupTables); the report's rulers (1 to 11)
+        ' keep the document's tabs, as no fragment sets theirs.
+        LookupTables.RouteByCode(ProcIdNum, _captions)
+        ReDim _rulers(11)
         ' The counts of plots written, by kind (1 control charts, 2 histograms).
         ReDim _codeArray(2)
         FillReportHeader()

@@ -367,6 +367,10 @@ Partial Friend NotInheritable Class ChartData
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         _axisSets = Records
         _panel = Frm
+        ' The notes' texts are the code's label table (LookupTables); the report's rulers (1 to 11)
+        ' keep the document's tabs, as no fragment sets theirs.
+        LookupTables.RouteByCode(ProcIdNum, _messages)
+        ReDim _rulers(11)
         ' The counts of plots written, by kind, read by level 2's sections.
         ReDim _chartIndexes(2)
         SetReportTitles()

@@ -361,6 +361,10 @@ Namespace Charting
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         SubgroupRecords = Records
         Panel = Frm
+        ' The notes' texts are the code's label table (LookupTables); the report's rulers (1 to 11)
+        ' keep the document's tabs, as no fragment sets theirs.
+        LookupTables.RouteByCode(ProcIdNum, Messages)
+        ReDim _rulers(11)
         ' The counts of plots written, by kind, read by level 2's sections.
         ReDim GroupCounts(2)
         SetReportTitles()

@@ -321,6 +321,10 @@ Partial Friend NotInheritable Class ControlChartCalculator
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         ControlCharts = Records
         _panelForm = Frm
+        ' The notes' texts are the code's label table (LookupTables); the report's rulers (1 to 11)
+        ' keep the document's tabs, as no fragment sets theirs.
+        LookupTables.RouteByCode(ProcIdNum, _labels)
+        ReDim _rulers(11)
         ' The counts of plots written, by kind, read by level 2's sections.
         ReDim Counts(2)
         SetTitleBlock()

@@ -73,8 +73,9 @@ Friend Module ErrorMessagesFirst
                 messages(127) = StringTable2.GetText(630831)
 
             Case 187
-                ' This makes 139 slots (0 to 138), filled up to index 130.
-                messages = New String(138) {}
+                ' This makes 140 slots (0 to 139), filled up to index 130; its reader, CapabilityAnalyzer,
+                ' reads up to 139 (the capability section's title).
+                messages = New String(139) {}
                 messages(1) = StringTable2.GetText(784218)
                 messages(2) = StringTable2.GetText(784289)
                 messages(11) = StringTable2.GetText(784332)

@@ -402,6 +402,10 @@ Partial Friend NotInheritable Class ReportBuilder13
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         _channels = Records
         _panel = Frm
+        ' The notes' texts are the code's label table (LookupTables); the report's rulers (1 to 19)
+        ' keep the document's tabs, as no fragment sets theirs.
+        LookupTables.RouteByCode(ProcIdNum, _columnLabels)
+        ReDim _rulers(19)
         ' The counts of plots written, by kind (1 charts, 2 histograms), read by level 2's notes.
         ReDim _colorIndices(2)
         SetReportTitles()
