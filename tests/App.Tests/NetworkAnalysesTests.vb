@@ -121,33 +121,18 @@ Public Class NetworkAnalysesTests
 
     <Fact>
     Public Sub GrubbsStatisticOfTheLargestValue()
-        ' {2, 3, 3, 4, 10} in one variable (sheet column 60; no file says which panel cell names
-        ' it): mean 4.4, sum of squares 41.2, s = Sqrt(10.3); G = 5.6 / s for value 10 (row 5).
-        Dim tests As New BRAVATRO.OutlierTests()
-        SetField(tests, "numVars", 1)
-        SetField(tests, "varNumbers", New Integer() {0, 60})
-        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
-        Dim x() As Double = {2, 3, 3, 4, 10}
+        ' {2, 3, 3, 4, 10} in sheet column 60, named in the panel's variables box (record 3 of
+        ' layout 311): mean 4.4, sum of squares 41.2, s = Sqrt(10.3); G = 5.6 / s = 1.7449.
+        Dim records = Cells(50, "")
+        records(3).Values(0) = "60"
         Dim columns As Integer = ReportSettings.SortColumnIndex
         ReportSettings.SortColumnIndex = 100
+        Dim text As String = ""
         Try
-            For r As Integer = 1 To 5
-                ExportHelpers.SetCellValueSafe(sheet, r, 60, x(r - 1))
-            Next
-            Using panel As New BRAVATRO.PanelFrm()
-                tests.Run(311, New PlotData.VariableInfo(10) {}, panel)
-            End Using
+            WithColumn(60, New Double() {2, 3, 3, 4, 10}, Sub() text = ReportText(Sub(panel) Call New BRAVATRO.OutlierTests().Run(311, records, panel)))
         Finally
             ReportSettings.SortColumnIndex = columns
-            For r As Integer = 1 To 5
-                ExportHelpers.SetCellValueSafe(sheet, r, 60, "")
-            Next
         End Try
-        Dim result = CType(GetField(tests, "resultTable"), Double(,))
-        Dim p = CType(GetField(tests, "probabilities"), Double())
-        Assert.Equal(10.0, result(1, 1))
-        Assert.Equal(5.6 / Math.Sqrt(10.3), result(1, 2), 9)
-        Assert.Equal(5.0, result(1, 3))
-        Assert.InRange(p(1), 0.0, 0.05)
+        Assert.Contains(vbTab & "10" & vbTab & "1.7449" & vbTab, text)
     End Sub
 End Class

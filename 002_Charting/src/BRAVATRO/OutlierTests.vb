@@ -518,6 +518,7 @@ Public NotInheritable Class OutlierTests
     Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         FieldTable = Records
         panelForm = Frm
+        ReadInputs()
         If groupVarNo > 0 Then
             CollectByGroupVariable()
         Else
@@ -537,6 +538,43 @@ Public NotInheritable Class OutlierTests
             GrubbsCalc(hypothesisType, n, dataValues, resultTable(g, 1), resultTable(g, 2), probabilities(g), index)
             resultTable(g, 3) = index
         Next
+        WriteReport()
+    End Sub
+
+    ''' <summary>
+    ''' Reads the variables from the panel's records as layout 311 (DialogLayouts.BuildPage) places
+    ''' them: the variables in record 3 (the first multi-variable box), the group variable in record
+    ''' 4 and the variable whose values it groups in record 5 (the single-variable boxes that
+    ''' layouts 316 and 317 pair in the same way).
+    ''' </summary>
+    Private Sub ReadInputs()
+        ParserHelpers.ParseIndexList(0, FieldTable(3).Values(0), ReportSettings.SortColumnIndex, numVars, varNumbers, True)
+        groupVarNo = ParserHelpers.ParseVariable(0, FieldTable(4).Values(0))
+        If groupVarNo > 0 Then
+            ReDim cellValues(2)
+            cellValues(1).VarNo = ParserHelpers.ParseVariable(0, FieldTable(5).Values(0))
+            cellValues(1).InternalType = Enums._InternalType.Numeric
+            cellValues(2).VarNo = groupVarNo
+            cellValues(2).InternalType = Enums._InternalType.Text
+            cellValues(2).DataType = ExportHelpers.GetFieldValue(ImportSettings.VariableField.ColumnSpan, groupVarNo)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' One row per group under the procedure's title: the group, the suspected value, G, its
+    ''' p-value and the value's place in the group.
+    ''' </summary>
+    Private Sub WriteReport()
+        ReDim rulers(2)
+        Section2.PageTitle.Title = StringTable2.GetText(548061) : Section2.FirstTopTitle = 1
+        Section2.TitleRuler = rulers(1)
+        ReportPrinter.PrintReport(Section2)
+        ReportPrinter.SetTabStops(rulers(2), 5, 0.5, 2.5, 3.7, 4.9, 6.1, 0, 0, 0, 0, 0, 0, 0, 0, 0)
+        ReportPrinter.ApplyTabsToSelection(rulers(2), Section2)
+        For g As Integer = 1 To resultCount
+            ReportPrinter.WriteCell(outlierData.GroupName(g), 0, resultTable(g, 1), 0, FormatHelpers.FormatNumber(resultTable(g, 2), "0.0000"), 0, FormatHelpers.FormatNumber(probabilities(g), "0.0000"), 0, resultTable(g, 3), 0, Section2)
+        Next
+        ReportPrinter.Commit(Section2)
     End Sub
 End Class
 End Namespace
