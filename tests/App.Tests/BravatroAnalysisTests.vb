@@ -31,7 +31,7 @@ Public Class BravatroAnalysisTests
     End Function
 
     <Fact>
-    Public Sub LinearProgramReportTotalsTheObjective()
+    Public Sub LinearProgramReportStepLayout361NotInFiles()
         ' The solved program's report (the solving step is in no file): x = 2, y = 3 with
         ' objective coefficients 5 and 4 give 2 * 5 + 3 * 4 = 22; constraint x + 2y reaches 8.
         Dim lp As New BRAVATRO.LP11Code()
@@ -49,7 +49,7 @@ Public Class BravatroAnalysisTests
     End Sub
 
     <Fact>
-    Public Sub MixedIntegerProgramReportTotalsTheObjective()
+    Public Sub MixedIntegerReportStepLayout362NotInFiles()
         ' Integer solution x = 4, y = 1 with objective coefficients 3 and 2: 4 * 3 + 1 * 2 = 14;
         ' constraint 2x + y reaches 9.
         Dim milp As New BRAVATRO.MILPcode()
@@ -69,7 +69,7 @@ Public Class BravatroAnalysisTests
     End Sub
 
     <Fact>
-    Public Sub QuadraticProgramReportGivesEachConstraintItsValue()
+    Public Sub QuadraticProgramReportStepLayout363NotInFiles()
         ' Solution (gPlt row) x = 3, y = 4; constraint x + 2y with right side 12 reaches 11. With
         ' G as below and linear terms -1, -2 (gSample row) the objective the solve leaves in DSum
         ' is 0.5 * (9 + 2 * 0.5 * 12 + 3 * 16) - 3 - 8 = 34.5 - 11 = 23.5.
@@ -95,7 +95,7 @@ Public Class BravatroAnalysisTests
     Private Shared ReadOnly Series As Double() = {0, 1, 2, 3, 4, 5}
 
     <Fact>
-    Public Sub ArimaAutocorrelationsAndLjungBox()
+    Public Sub ArimaStepsLayout39NotInFiles()
         ' The series 1 to 5 in sheet column 60 with the mean-only model (no AR, MA or differencing
         ' terms; the mean is taken out): its residuals are the series about its mean 3. No file
         ' reads the series, the orders or the search settings from the panel, so they are set here.

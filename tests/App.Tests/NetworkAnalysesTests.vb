@@ -1,7 +1,8 @@
 Imports Charting
 
-' The network analyses run from their entries on arcs in the data window. No file says which
-' panel cells name the node, size and supply columns or the two end nodes, so the tests set them.
+' The network analyses' computing steps, run through their entries on arcs in the data window.
+' Their layouts (367, 368, 380) are not in the files, so no file says which records name the node,
+' size and supply columns or the two end nodes: these tests set them (Grubbs, 311, reads its own).
 Public Class NetworkAnalysesTests
     Private Shared Function Arc(fromNode As Integer, toNode As Integer, size As Double) As Network.Arc
         Return New Network.Arc With {.FromNode = fromNode, .ToNode = toNode, .StartNode = fromNode, .EndNode = toNode, .Capacity = size, .Distance = size}
@@ -52,7 +53,7 @@ Public Class NetworkAnalysesTests
     End Sub
 
     <Fact>
-    Public Sub MaximumFlowOfFourNodesIsTheMinimumCut()
+    Public Sub MaximumFlowStepLayout368NotInFiles()
         ' Every cut between 1 and 4 ({1}, {1,2}, {1,2,3}) carries 5.
         Dim model As New BRAVATRO.MaxFlowCode()
         SetField(model, "List", New StatisticalTypes.FactorType() {Nothing, NodeColumn(60), NodeColumn(61)})
@@ -73,7 +74,7 @@ Public Class NetworkAnalysesTests
     End Sub
 
     <Fact>
-    Public Sub ShortestRouteOfFourNodesGoesThroughTheCheapLegs()
+    Public Sub ShortestRouteStepLayout367NotInFiles()
         ' With the sizes as lengths 1-2-4 and 1-3-4 are 5 long and 1-2-3-4 is 7.
         Dim route As New BRAVATRO.ShortestRouteCode()
         SetField(route, "TopFac", New StatisticalTypes.FactorType() {Nothing, NodeColumn(61), NodeColumn(60)})
@@ -92,7 +93,7 @@ Public Class NetworkAnalysesTests
     End Sub
 
     <Fact>
-    Public Sub TransshipmentShipsAlongTheCheapestChain()
+    Public Sub TransshipmentStepLayout380NotInFiles()
         ' Node 1 supplies 3 and node 4 takes 3 (the supply table in columns 63 and 64); costs 1-2
         ' (1), 1-3 (4), 2-3 (1), 2-4 (5), 3-4 (1): 1-2-3-4 costs 3 a unit, so 9 in all.
         Dim model As New BRAVATRO.TransshipmentCode()
