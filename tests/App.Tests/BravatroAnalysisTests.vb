@@ -139,8 +139,8 @@ Public Class BravatroAnalysisTests
         ' Variables 60 and 61 over rows 1 to 4 (one variable group), the mean (statistic 4) as the
         ' one row: (1 + 3 + 5 + 7) / 4 = 4 and (2 + 2 + 4 + 12) / 4 = 5. The panel cells put the
         ' statistics on the rows (107) and the variables on the columns (106), no grouping
-        ' variables (2, 7). No file reads the statistics, variables or rows from the panel, so
-        ' they are set here.
+        ' variables (2, 7), the variables in cell 75. No file reads the statistics or rows from
+        ' the panel (the statistics list's texts are filled by nothing), so they are set here.
         Dim tables As New BRAVATRO.DescTables11()
         Dim ptt As ResultTypes.PanelData
         ptt.GroupCount = 1
@@ -151,11 +151,7 @@ Public Class BravatroAnalysisTests
         ptt.GroupNames(4) = "Mean"
         Dim formats(24) As String
         formats(4) = "0.000"
-        Dim variables(2) As StatisticalTypes.FactorType
-        variables(1).VarName = "A" : variables(1).Var.VarNo = 60
-        variables(2).VarName = "B" : variables(2).Var.VarNo = 61
         SetField(tables, "ptt", ptt) : SetField(tables, "NGroups", 1) : SetField(tables, "BoxColName", formats)
-        SetField(tables, "spfctr", variables) : SetField(tables, "nFactors", 2)
         SetField(tables, "brk", New PlotData.BreakParmType(1) {})
         SetField(tables, "vargrp", New Integer() {0, 1, 1, 1, 1})
         SetField(tables, "NRows", 4) : SetField(tables, "FirstRow", 1) : SetField(tables, "LastRow", 4)
@@ -163,7 +159,8 @@ Public Class BravatroAnalysisTests
         Dim records = Cells(200)
         records(106).Values(0) = BRAVATRO.Enums._ItemLoc.Column
         records(107).Values(0) = BRAVATRO.Enums._ItemLoc.Row
-        records(75).Values(0) = "60-61"
+        ' The two columns of cell 75 joined by the list separator (a hidden string).
+        records(75).Values(0) = "60" & StringTable2.GetText(37146) & "61"
         Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
         Dim a() As Double = {1, 3, 5, 7}, b() As Double = {2, 2, 4, 12}
         Dim columns As Integer = ReportSettings.SortColumnIndex

@@ -2,9 +2,10 @@ Imports System.Reflection
 Imports Charting
 
 ' The grouped descriptive tables (DescTablesToDatabase, id 397) from their entry: one table per
-' group of data rows, a row per statistic and a column per variable. No file reads the groups,
-' the statistic rows or the variables from the panel, so they are set here: rows 1 and 2 form
-' group 1 (values 1 and 3, mean 2), rows 3 and 4 group 2 (values 5 and 9, mean 7).
+' group of data rows, a row per statistic and a column per variable. The entry reads the variable
+' from the panel's record 1; no file reads the groups or the statistic rows (the statistics list's
+' texts are filled by nothing), so they are set here: rows 1 and 2 form group 1 (values 1 and 3,
+' mean 2), rows 3 and 4 group 2 (values 5 and 9, mean 7).
 Public Class DescTablesToDatabaseEntryTests
     <Fact>
     Public Sub EachGroupTableHoldsItsRowsMean()
@@ -16,12 +17,9 @@ Public Class DescTablesToDatabaseEntryTests
         ' Statistic 4 is the mean; a negative entry makes it a row of the table.
         panelData.IncludeStats = New Integer(24) {}
         panelData.IncludeStats(4) = -1
-        Dim factors(1) As StatisticalTypes.FactorType
-        factors(1).VarName = "V" : factors(1).Var.VarNo = 64
         field("DataPanel").SetValue(d, panelData)
-        field("GroupFactors").SetValue(d, factors)
         field("BreakParms").SetValue(d, New PlotData.BreakParmType(1) {})
-        field("NumGroupFactors").SetValue(d, 1) : field("NumResponseRows").SetValue(d, 1)
+        field("NumResponseRows").SetValue(d, 1)
         field("VariableNames").SetValue(d, New String() {"", "", "", "", "Mean"})
         field("VariableNicknames").SetValue(d, New String(4) {})
         field("StatFormats").SetValue(d, New String() {"", "", "", "", "0.00"})
@@ -30,11 +28,18 @@ Public Class DescTablesToDatabaseEntryTests
         field("NumGroups").SetValue(d, 2)
 
         Dim records = Cells(200)
-        WithColumn(64, New Double() {1, 3, 5, 9}, Sub()
-                                                       Using panel As New BRAVATRO.PanelFrm()
-                                                           d.Run(397, records, panel)
-                                                       End Using
-                                                   End Sub)
+        records(1).Values(0) = "64"
+        Dim columns As Integer = ReportSettings.SortColumnIndex
+        ReportSettings.SortColumnIndex = 100
+        Try
+            WithColumn(64, New Double() {1, 3, 5, 9}, Sub()
+                                                           Using panel As New BRAVATRO.PanelFrm()
+                                                               d.Run(397, records, panel)
+                                                           End Using
+                                                       End Sub)
+        Finally
+            ReportSettings.SortColumnIndex = columns
+        End Try
         Dim tables = CType(field("ColumnTables").GetValue(d), ResultTypes.TableData())
         Assert.Equal("Mean", tables(1).RowLabels(1))
         Assert.Equal(2.0, CDbl(tables(1).Cells(1, 1).Value), 12)

@@ -1416,6 +1416,9 @@ Partial Public NotInheritable Class DescTables11
         panel = Frm
         Dim options As Charting.ResultTypes.ReportOptions
         Charting.TableLayout.ResolveTableContents(CType(ProcIdNum, Enums.ParamKind), varTable, options)
+        ' The variables of the table's columns, from the box (record 75) whose count the layout's
+        ' display reads above.
+        Charting.ExportHelpers.InitFactors(varTable(75).Values(0), 0, 0, nFactors, spfctr)
         ComputeFactorRanges(nFactors, 0, spfctr, panel)
         For group As Integer = 1 To vargrp.Max()
             BoxPlotOneFactor(group, options)

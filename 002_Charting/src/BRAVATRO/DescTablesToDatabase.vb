@@ -634,6 +634,9 @@ Namespace BRAVATRO
         Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
             FieldTable = Records
             PanelForm = Frm
+            ' The variables of the table's columns, from layout 397's variables box (record 1; the
+            ' box 393 holds in record 75).
+            ExportHelpers.InitFactors(FieldTable(1).Values(0), 0, 0, NumGroupFactors, GroupFactors)
             InitRulers()
             ' One table per group of data rows (RowGroups), with its plots when plots are on.
             ReDim ColumnTables(NumGroups)
