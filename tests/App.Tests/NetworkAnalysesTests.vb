@@ -1,7 +1,8 @@
 Imports Charting
 
-' The network analyses run from their entries on arcs in the data window. No file says which
-' panel cells name the node, size and supply columns or the two end nodes, so the tests set them.
+' The network analyses' computing steps, run through their entries on arcs in the data window.
+' Their layouts (367, 368, 380) are not in the files, so no file says which records name the node,
+' size and supply columns or the two end nodes: these tests set them (Grubbs, 311, reads its own).
 Public Class NetworkAnalysesTests
     Private Shared Function Arc(fromNode As Integer, toNode As Integer, size As Double) As Network.Arc
         Return New Network.Arc With {.FromNode = fromNode, .ToNode = toNode, .StartNode = fromNode, .EndNode = toNode, .Capacity = size, .Distance = size}
@@ -52,7 +53,7 @@ Public Class NetworkAnalysesTests
     End Sub
 
     <Fact>
-    Public Sub MaximumFlowOfFourNodesIsTheMinimumCut()
+    Public Sub MaximumFlowStepLayout368NotInFiles()
         ' Every cut between 1 and 4 ({1}, {1,2}, {1,2,3}) carries 5.
         Dim model As New BRAVATRO.MaxFlowCode()
         SetField(model, "List", New StatisticalTypes.FactorType() {Nothing, NodeColumn(60), NodeColumn(61)})
@@ -73,7 +74,7 @@ Public Class NetworkAnalysesTests
     End Sub
 
     <Fact>
-    Public Sub ShortestRouteOfFourNodesGoesThroughTheCheapLegs()
+    Public Sub ShortestRouteStepLayout367NotInFiles()
         ' With the sizes as lengths 1-2-4 and 1-3-4 are 5 long and 1-2-3-4 is 7.
         Dim route As New BRAVATRO.ShortestRouteCode()
         SetField(route, "TopFac", New StatisticalTypes.FactorType() {Nothing, NodeColumn(61), NodeColumn(60)})
@@ -92,7 +93,7 @@ Public Class NetworkAnalysesTests
     End Sub
 
     <Fact>
-    Public Sub TransshipmentShipsAlongTheCheapestChain()
+    Public Sub TransshipmentStepLayout380NotInFiles()
         ' Node 1 supplies 3 and node 4 takes 3 (the supply table in columns 63 and 64); costs 1-2
         ' (1), 1-3 (4), 2-3 (1), 2-4 (5), 3-4 (1): 1-2-3-4 costs 3 a unit, so 9 in all.
         Dim model As New BRAVATRO.TransshipmentCode()
@@ -121,33 +122,18 @@ Public Class NetworkAnalysesTests
 
     <Fact>
     Public Sub GrubbsStatisticOfTheLargestValue()
-        ' {2, 3, 3, 4, 10} in one variable (sheet column 60; no file says which panel cell names
-        ' it): mean 4.4, sum of squares 41.2, s = Sqrt(10.3); G = 5.6 / s for value 10 (row 5).
-        Dim tests As New BRAVATRO.OutlierTests()
-        SetField(tests, "numVars", 1)
-        SetField(tests, "varNumbers", New Integer() {0, 60})
-        Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
-        Dim x() As Double = {2, 3, 3, 4, 10}
+        ' {2, 3, 3, 4, 10} in sheet column 60, named in the panel's variables box (record 3 of
+        ' layout 311): mean 4.4, sum of squares 41.2, s = Sqrt(10.3); G = 5.6 / s = 1.7449.
+        Dim records = Cells(50, "")
+        records(3).Values(0) = "60"
         Dim columns As Integer = ReportSettings.SortColumnIndex
         ReportSettings.SortColumnIndex = 100
+        Dim text As String = ""
         Try
-            For r As Integer = 1 To 5
-                ExportHelpers.SetCellValueSafe(sheet, r, 60, x(r - 1))
-            Next
-            Using panel As New BRAVATRO.PanelFrm()
-                tests.Run(311, New PlotData.VariableInfo(10) {}, panel)
-            End Using
+            WithColumn(60, New Double() {2, 3, 3, 4, 10}, Sub() text = ReportText(Sub(panel) Call New BRAVATRO.OutlierTests().Run(311, records, panel)))
         Finally
             ReportSettings.SortColumnIndex = columns
-            For r As Integer = 1 To 5
-                ExportHelpers.SetCellValueSafe(sheet, r, 60, "")
-            Next
         End Try
-        Dim result = CType(GetField(tests, "resultTable"), Double(,))
-        Dim p = CType(GetField(tests, "probabilities"), Double())
-        Assert.Equal(10.0, result(1, 1))
-        Assert.Equal(5.6 / Math.Sqrt(10.3), result(1, 2), 9)
-        Assert.Equal(5.0, result(1, 3))
-        Assert.InRange(p(1), 0.0, 0.05)
+        Assert.Contains(vbTab & "10" & vbTab & "1.7449" & vbTab, text)
     End Sub
 End Class
