@@ -19,6 +19,7 @@ Partial Public Class PASSFrm
             LabelLayout.CopyPanelValues(items, n, SharedState.PanelForms(procId), procId)
             LabelLayout.UpdatePanelControls(items, n, SharedState.PanelForms(procId))
             PowerCalculate.Attach(SharedState.PanelForms(procId))
+            PanelFiles.Attach(SharedState.PanelForms(procId))
         End If
         SharedState.PanelForms(procId).Show()
         SharedState.PanelForms(procId).Activate()

@@ -40,27 +40,21 @@ Public Class PanelFillTests
         panel.Dispose()
     End Sub
     <Fact>
-    Public Sub PanelSavedWithItsValuesIsListedAmongItsRecentFilesAndReadsBack()
+    Public Sub PanelSavedThroughItsSaveCommandReadsBackFromItsRecentEntry()
         Dim panel As BRAVATRO.PanelFrm = OpenPanel(134)
         panel.Textbox1(21).Text = "3"
-        panel.ValidateChildren(ValidationConstraints.None)
-        Dim n As Integer = panel.NumFields, items(n) As SharedTypes.PanelObjType
-        For k As Integer = 1 To n
-            items(k) = CType(panel.Field(k), SharedTypes.PanelObjType)
-        Next
         Dim path As String = IO.Path.GetTempFileName()
-        Dim result As Integer, mode As Integer = 0, proc As Integer = 134
-        LabelLayout.WritePanelObjects(result, mode, path, n, items, proc)
-        Assert.Equal(1, result)
+        PanelFiles.SaveFile(panel, path)
         Assert.True(panel.FileItems(1).Available)
         Assert.Equal(path, panel.FileItems(1).ToolTipText)
 
-        ' Read back into the items and written into the panel's controls.
-        items(21).V(0) = "1"
-        LabelLayout.ReadPanelObjects(path, n, proc, items)
-        LabelLayout.UpdatePanelControls(items, n, panel)
+        ' The entry changed, then the saved file read back by a click on its recent entry.
+        panel.Textbox1(21).Text = "1"
+        panel.ValidateChildren(ValidationConstraints.None)
+        panel.FileItems(1).PerformClick()
         IO.File.Delete(path)
         Assert.Equal("3", panel.Textbox1(21).Text)
+        Assert.Equal("3", CType(panel.Field(21), SharedTypes.PanelObjType).V(0))
         panel.Dispose()
     End Sub
     <Fact>

@@ -156,6 +156,8 @@ Partial Public NotInheritable Class PanelFrm
 
         Dim name As String
         name = CType(sender, ToolStripMenuItem).Name
+        ' The other program's panels (ReportSettings.Mode 1) open and save their own panel files.
+        If ReportSettings.Mode <> 0 AndAlso (name = Menu_File_Open.Name OrElse name = Menu_File_ExportData.Name) Then Exit Sub
         If name = Menu_File_InputData.Name Then
             ' Inputs can be designed only when ReportSettings.Mode is 0.
             If ReportSettings.Mode = 0 Then
