@@ -58,6 +58,8 @@ namespace FarPoint.Win.Spread
             view = new SpreadView(this);
             editor = new CellType.GeneralEditor { Visible = false, BorderStyle = BorderStyle.FixedSingle };
             editor.KeyDown += EditorKeyDown;
+            // Tab ends the edit and moves to the next cell (EditorKeyDown), not the focus out of the grid.
+            editor.PreviewKeyDown += (o, a) => { if (a.KeyCode == Keys.Tab) a.IsInputKey = true; };
             Controls.Add(editor);
         }
 

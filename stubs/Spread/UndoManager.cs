@@ -18,6 +18,9 @@ namespace FarPoint.Win.Spread.UndoRedo
         public virtual bool PerformUndoAction(object sender) { PerformAction(sender); return true; }
         public override void PerformAction(object sender) { }
         public abstract bool Undo(object sender);
+        /// <summary>What the undo list shows for the action (the Undo menu item adds it to its caption):
+        /// the built-in actions name what they do, others name nothing unless they say.</summary>
+        public override string ToString() => "";
     }
 
     /// <summary>Keeps the actions done through it, undoes and redoes them.</summary>
@@ -75,6 +78,7 @@ namespace FarPoint.Win.Spread.UndoRedo
         protected override bool SaveUndoState() { oldValue = sheet.GetValue(row, column); return true; }
         public override bool PerformUndoAction(object sender) { if (newValue is string s) sheet.SetText(row, column, s); else sheet.SetValue(row, column, newValue); return true; }
         public override bool Undo(object sender) { sheet.SetValue(row, column, oldValue); sheet.SetActiveCell(row, column); return true; }
+        public override string ToString() => "Cell edit";
     }
 
     /// <summary>Keeps the values of a block of cells so that a change to them can be undone.</summary>
@@ -99,6 +103,7 @@ namespace FarPoint.Win.Spread.UndoRedo
             var s = SheetOf(sender); if (s == null) return false;
             Keep(s, FpSpread.SelectedBlock(s)); s.owner?.ClipboardCut(); return true;
         }
+        public override string ToString() => "Cut";
     }
 
     /// <summary>Pastes the clipboard at the active cell; Undo puts the old values back.</summary>
@@ -112,6 +117,7 @@ namespace FarPoint.Win.Spread.UndoRedo
             foreach (var l in lines) cols = Math.Max(cols, l.Split('\t').Length);
             Keep(s, new CellRange(s.ActiveRowIndex, s.ActiveColumnIndex, lines.Length, cols)); s.owner?.ClipboardPaste(); return true;
         }
+        public override string ToString() => "Paste";
     }
 
     /// <summary>Changes the zoom; Undo puts the old zoom back.</summary>
@@ -122,6 +128,7 @@ namespace FarPoint.Win.Spread.UndoRedo
         protected override bool SaveUndoState() { oldZoom = spread.ZoomFactor; return true; }
         public override bool PerformUndoAction(object sender) { spread.ZoomFactor = newZoom; return true; }
         public override bool Undo(object sender) { spread.ZoomFactor = oldZoom; return true; }
+        public override string ToString() => "Zoom";
     }
 
     /// <summary>Sets the width of columns; Undo puts the old widths back.</summary>
@@ -132,5 +139,6 @@ namespace FarPoint.Win.Spread.UndoRedo
         protected override bool SaveUndoState() { old = new float[count]; for (int i = 0; i < count; i++) old[i] = sheet.GetColumnWidth(first + i); return true; }
         public override bool PerformUndoAction(object sender) { for (int i = 0; i < count; i++) sheet.SetColumnWidth(first + i, width); return true; }
         public override bool Undo(object sender) { for (int i = 0; i < count; i++) sheet.SetColumnWidth(first + i, old[i]); return true; }
+        public override string ToString() => "Column width";
     }
 }

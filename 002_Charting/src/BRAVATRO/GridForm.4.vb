@@ -57,7 +57,8 @@ Namespace BRAVATRO
 
         End Sub
         ''' <summary>
-        ''' The edit commands below are enabled only when whole columns are selected.
+        ''' The edit commands below are enabled only while the sheet's cells are the source (a press
+        ''' on a grid or the end of a cell edit), not an open cell editor.
         ''' Copy-with-filter also depends on Context, which must be set before this runs in that
         ''' mode.
         ''' </summary>

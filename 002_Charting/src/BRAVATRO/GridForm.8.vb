@@ -58,6 +58,12 @@ Namespace BRAVATRO
             End If
         End Sub
 
+        ' A cell of the data or the variable information changed after loading: the data are marked
+        ' as entered, so New, Open and Exit ask to save them (SaveMaybe).
+        Private Sub MarkDataEntered(ByVal sender As Object, ByVal e As SheetViewEventArgs) Handles DataSheet.CellChanged, VarInfoSheet.CellChanged
+            If GrdFrmLoadedFlag Then ReportSettings.DataEntryMode = 1
+        End Sub
+
         Private Sub SyncPrimaryViewports(ByVal sender As Object, ByVal e As ColumnViewportWidthChangedEventArgs) Handles FpSpread1.ColumnViewportWidthChanged
             If ViewMode = ImportSettings.ViewMode2.Primary Then
                 ' Only one viewport is added or removed per event, at the same index as the one
@@ -133,6 +139,8 @@ Namespace BRAVATRO
 
             ' Puts back the Undo text that edit start replaced with the formula context-menu text.
             Menu_Edit_Undo.Text = _originalUndoText
+            ' The editor is closed: the edit commands act on the sheet's cells again.
+            _cellSourceKind = ImportSettings.EditMode.SelectWholeCols
 
             Dim RefSpread As FpSpread = FpSpread1
             ' Edit start shows the saved cell value here, and edit end resets it to 0.
@@ -336,6 +344,8 @@ Namespace BRAVATRO
             Toolbar_Undo.Enabled = mnu_EditRedo_Data.Enabled
 
             Menu_Edit_Undo.Text = _originalUndoText
+            ' The editor is closed: the edit commands act on the sheet's cells again.
+            _cellSourceKind = ImportSettings.EditMode.SelectWholeCols
 
             If ViewMode = ImportSettings.ViewMode2.Hidden Then
                 ' In Hidden view, with active column 10, the method returns before the active text

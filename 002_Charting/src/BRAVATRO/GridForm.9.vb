@@ -73,15 +73,15 @@ Partial Public NotInheritable Class GridForm
 
       ViewMode = Sheet
       If Sheet = ImportSettings.ViewMode2.Primary Then
-         FpSpread2.ActiveSheet = VarInfoSheetVertical
-         ' Rows and columns swap between the two sheets. The data sheet's active row becomes the
-         ' transposed sheet's active column, and the reverse in the other branch.
-         VarInfoSheetVertical.ActiveColumnIndex = DataSheet.ActiveRowIndex
-         ' An active data column of 10 maps to transposed row 0 rather than row 10.
-         If DataSheet.ActiveColumnIndex = 10 Then
-            VarInfoSheetVertical.ActiveRowIndex = 0
+         FpSpread2.ActiveSheet = VarInfoSheet
+         ' Rows and columns swap between the two sheets. The code sheet's active row becomes the
+         ' info sheet's active column, and the reverse in the other branch.
+         VarInfoSheet.ActiveColumnIndex = VarInfoSheetVertical.ActiveRowIndex
+         ' The code sheet's button column 10 maps to info row 0 rather than row 10.
+         If VarInfoSheetVertical.ActiveColumnIndex = 10 Then
+            VarInfoSheet.ActiveRowIndex = 0
          Else
-            VarInfoSheetVertical.ActiveRowIndex = DataSheet.ActiveColumnIndex
+            VarInfoSheet.ActiveRowIndex = VarInfoSheetVertical.ActiveColumnIndex
          End If
          VarInfoSheet.RowHeader.Columns(0).Width = VarInfoSheetVertical.RowHeader.Columns(0).Width
          ' Each view restores its own splitter position, the one ClampSplitter last recorded for
@@ -104,10 +104,10 @@ Partial Public NotInheritable Class GridForm
          UpdateStatusLabels()
          ToolTipHelper.SetToolTipText(ShortFSToolTip, PnlS0, ReportSettings.TipTexts(28))
       Else
-         FpSpread2.ActiveSheet = DataSheet
+         FpSpread2.ActiveSheet = VarInfoSheetVertical
          VarInfoSheet.RowHeader.Columns(0).Width = FindRowLabelWidth()
-         DataSheet.ActiveColumnIndex = VarInfoSheetVertical.ActiveRowIndex
-         DataSheet.ActiveRowIndex = VarInfoSheetVertical.ActiveColumnIndex
+         VarInfoSheetVertical.ActiveColumnIndex = VarInfoSheet.ActiveRowIndex
+         VarInfoSheetVertical.ActiveRowIndex = VarInfoSheet.ActiveColumnIndex
          GridSplitContainer.SplitterDistance = MaxRow
          FpSpread2.ZoomFactor = DefaultScale
          FpSpread2.ShowActiveCell(VerticalPosition.Nearest, HorizontalPosition.Nearest)
@@ -158,17 +158,17 @@ Partial Public NotInheritable Class GridForm
    Friend Sub SetExtraRowVisible(ByVal Value As Boolean)
 
       If Value Then
-         VarInfoSheetVertical.Rows(9).Visible = True
-         DataSheet.Columns(9).Visible = True
-         ' Row 9 of the transposed sheet and column 9 of the data sheet are shown or hidden
+         VarInfoSheet.Rows(9).Visible = True
+         VarInfoSheetVertical.Columns(9).Visible = True
+         ' Row 9 of the info sheet and column 9 of the code sheet are shown or hidden
          ' together. With 10 rows this gives 22*10+48 = 268 before DPI scaling, or 246 when one
          ' row is hidden.
-         BaseHeight = DpiScaler.ScaleHeight(22 * VarInfoSheetVertical.RowCount + 48)
+         BaseHeight = DpiScaler.ScaleHeight(22 * VarInfoSheet.RowCount + 48)
          SavedLastRow = BaseHeight
       Else
-         VarInfoSheetVertical.Rows(9).Visible = False
-         DataSheet.Columns(9).Visible = False
-         BaseHeight = DpiScaler.ScaleHeight(22 * (VarInfoSheetVertical.RowCount - 1) + 48)
+         VarInfoSheet.Rows(9).Visible = False
+         VarInfoSheetVertical.Columns(9).Visible = False
+         BaseHeight = DpiScaler.ScaleHeight(22 * (VarInfoSheet.RowCount - 1) + 48)
          SavedLastRow = BaseHeight
       End If
       ' Converts the zoom factor to a percentage, so 1.0 becomes 100.

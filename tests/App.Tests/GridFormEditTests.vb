@@ -1,0 +1,51 @@
+Imports System.Windows.Forms
+Imports Charting
+Imports FarPoint.Win.Spread.UndoRedo
+
+Public Class GridFormEditTests
+    <Fact>
+    Public Sub AValueTypedIntoColumnJIsInTheDataSheet()
+        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
+        ' A new workbook (its extra info row hidden), shown in the list view and back, as the View menu does.
+        grid.ResetFileInfo()
+        grid.ResetWorkbook()
+        grid.SwitchSheet(ImportSettings.ViewMode2.Hidden)
+        grid.SwitchSheet(ImportSettings.ViewMode2.Primary)
+        Assert.Same(grid.VarInfoSheet, grid.FpSpread2.ActiveSheet)
+        Assert.True(grid.DataSheet.Columns(9).Visible)
+        ' What typing 7 and Enter in cell J1 of the data grid commits.
+        grid.DataSheet.SetActiveCell(0, 9)
+        grid.FpSpread1.UndoManager.PerformUndoAction(New CellEditUndoAction(grid.FpSpread1.ActiveSheet, 0, 9, "7"))
+        Assert.Equal(7.0, CDbl(grid.DataSheet.GetValue(0, 9)))
+    End Sub
+
+    <Fact>
+    Public Sub AnEditedSheetAsksToSaveOnNew()
+        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
+        grid.ResetFileInfo()
+        grid.ResetWorkbook()
+        Dim asked As String = Nothing
+        ' Answers the save question with Cancel.
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               Dim box = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.Text = StringTable2.GetText(271882))
+                               If box Is Nothing Then Return
+                               t.Stop()
+                               asked = box.Text
+                               box.DialogResult = DialogResult.Cancel
+                           End Sub
+        ' The window as it is once loaded.
+        grid.GrdFrmLoadedFlag = True
+        Try
+            grid.FpSpread1.UndoManager.PerformUndoAction(New CellEditUndoAction(grid.DataSheet, 0, 0, "5"))
+            t.Start()
+            grid.FileSubs(0)
+        Finally
+            t.Dispose()
+            grid.GrdFrmLoadedFlag = False
+            ReportSettings.DataEntryMode = 0
+        End Try
+        Assert.Equal(StringTable2.GetText(271882), asked)
+        Assert.Equal(5.0, CDbl(grid.DataSheet.GetValue(0, 0)))
+    End Sub
+End Class
