@@ -6,7 +6,7 @@ Public Class GridFormEditTests
     <Fact>
     Public Sub AValueTypedIntoColumnJIsInTheDataSheet()
         Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
-        ' A new workbook (its extra info row hidden), shown in the list view and back, as the View menu does.
+        ' A new workbook (its extra info row hidden) in each of the two views the start restores.
         grid.ResetFileInfo()
         grid.ResetWorkbook()
         grid.SwitchSheet(ImportSettings.ViewMode2.Hidden)
