@@ -5,7 +5,7 @@ Imports Charting
 ' tests set those inputs and run the procedure's entry or its own steps.
 Public Class CombinatorialBoxPlot2Tests
     <Fact>
-    Public Sub IndependenceFitOfATwoByTwoTableGivesThePearsonChiSquare()
+    Public Sub IndependenceFitOfATwoByTwoTableGivesThePearsonChiSquare_VariablesReadByNoFile()
         ' Through the entry: rows of columns 83 and 84 (the two factors, date levels) with their
         ' counts in column 85, 10, 20 / 30, 40 (N 100, row totals 30 and 70, column totals 40 and
         ' 60), under the model A^B: expected 12, 18, 28, 42, so X^2 = 4/12 + 4/18 + 4/28 + 4/42 =
@@ -31,7 +31,7 @@ Public Class CombinatorialBoxPlot2Tests
         Next
         Dim c As New CombinatorialAnalyzer()
         ' The panel's settings (no file reads them): the factors, the count column, the model,
-        ' the fitting limits and the message texts.
+        ' the fitting limits.
         SetField(c, "InputSize", 2) : SetField(c, "_factors", factors)
         SetField(c, "_valueItems", items) : SetField(c, "_designSize", 3)
         SetField(c, "_stepIndex", 85) : SetField(c, "_caseCount", 4)
@@ -39,8 +39,6 @@ Public Class CombinatorialBoxPlot2Tests
             SetField(c, flag, 1)
         Next
         SetField(c, "Combined", "A^B") : SetField(c, "_bottomIndex", 10) : SetField(c, "_drift", 0.0001)
-        SetField(c, "_messages", Enumerable.Range(0, 81).Select(Function(i) "M" & i).ToArray())
-        SetField(c, "_rulers", New PlotData.RulerType(6) {})
         Dim document As New PlotData.HeType
         document.PageTitle.Title = "Log-linear models" : document.FirstTopTitle = 1
         SetField(c, "_document", document)

@@ -6,12 +6,11 @@ Imports Charting
 <Collection("Chart defaults")>
 Public Class DescriptiveEntryTests
     <Fact>
-    Public Sub OneColumnGivesTheHandMeanAndStandardDeviation()
+    Public Sub OneColumnGivesTheHandMeanAndStandardDeviation_Layout51NotInFiles()
         ' 2, 4, 4, 4, 5, 5, 7, 9: sum 40, mean 5; squared deviations 9+1+1+1+0+0+4+16 = 32,
         ' s = Sqrt(32 / 7) = 2.138; median (4 + 5) / 2 = 4.5.
         Dim values() As Double = {2, 4, 4, 4, 5, 5, 7, 9}
         Dim ds As New DescriptiveStatistics()
-        SetField(ds, "Messages", Texts(99))
         SetField(ds, "VariableIndexes", New Integer() {0, 70})
         SetField(ds, "SelectedIndex", 1)
         SetField(ds, "FirstIndex", 1)
@@ -30,7 +29,7 @@ Public Class DescriptiveEntryTests
     End Sub
 
     <Fact>
-    Public Sub TwoCategoryRunsTestGivesTheHandZ()
+    Public Sub TwoCategoryRunsTestGivesTheHandZ_Layout334NotInFiles()
         ' Categories 1 1 2 2 2 1: three runs of groups of 3 and 3. Expected runs 2*3*3/6 + 1 = 4,
         ' variance 2*3*3*(2*3*3 - 6) / (6^2 * 5) = 1.2, so z = (3 - 4) / Sqrt(1.2).
         Dim values() As Double = {1, 1, 2, 2, 2, 1}
@@ -45,7 +44,6 @@ Public Class DescriptiveEntryTests
             items(i).Selected = True
         Next
         SetField(rs, "_items", items)
-        SetField(rs, "_rulers", New PlotData.RulerType(10) {})
         SetField(rs, "_heType", Report("Runs test"))
         SetField(rs, "_columnWidths", New Integer(4) {})
         Using panel As New BRAVATRO.PanelFrm()
@@ -58,12 +56,11 @@ Public Class DescriptiveEntryTests
     End Sub
 
     <Fact>
-    Public Sub PairedColumnsGiveTheHandTAndCorrelation()
+    Public Sub PairedColumnsGiveTheHandTAndCorrelation_Layout21NotInFiles()
         ' Pairs (1, 2), (3, 6), (5, 7): means 3 and 5, cross products 6 + 0 + 4 = 10, sums of
         ' squares 8 and 14, so r = 10 / Sqrt(112). Differences -1, -3, -2: mean -2, s = 1,
         ' t against the hypothesized difference 0 = -2 / (1 / Sqrt(3)).
         Dim pb As New PageBuilder()
-        SetField(pb, "_labelNames", Texts(99))
         SetField(pb, "_firstVarNumbers", New Integer() {0, 72})
         SetField(pb, "_secondVarNumbers", New Integer() {0, 73})
         SetField(pb, "_groupIndex", 1)
@@ -82,7 +79,7 @@ Public Class DescriptiveEntryTests
     End Sub
 
     <Fact>
-    Public Sub CrossoverNeedsTwoSubjectsInEachSequence()
+    Public Sub CrossoverNeedsTwoSubjectsInEachSequence_Layout145NotInFiles()
         ' Four subjects with both periods, three in sequence 1 and one in sequence 2: enough rows
         ' (4) but sequence 2 has fewer than two, so the run ends with that message in the notes
         ' before any table.
@@ -104,7 +101,7 @@ Public Class DescriptiveEntryTests
     End Sub
 
     <Fact>
-    Public Sub TwoByTwoFactorialEffects()
+    Public Sub TwoByTwoFactorialEffects_Layout27NotInFiles()
         ' A = -1, 1, -1, 1 and B = -1, -1, 1, 1 with y = 10, 14, 12, 20: effect of A
         ' (14 + 20 - 10 - 12) / 2 = 6, of B (12 + 20 - 10 - 14) / 2 = 4, of AB (10 + 20 - 14 - 12) / 2 = 2.
         ' The run ends with the normal probability plot of the effects, drawn with the chart defaults.
@@ -122,8 +119,6 @@ Public Class DescriptiveEntryTests
         SetField(tb, "LabelIndex", 79)
         SetField(tb, "ValueCount", 1)
         SetField(tb, "Chart", Report("Factorial"))
-        SetField(tb, "_labels", Texts(99))
-        SetField(tb, "_rulers", New PlotData.RulerType(10) {})
         SetField(tb, "ColumnFactors", New StatisticalTypes.FactorType(2) {})
         SetField(tb, "Factors", New StatisticalTypes.FactorType(1) {})
         ' The row buffer spans the sheet's columns (SortColumnIndex).
@@ -147,7 +142,7 @@ Public Class DescriptiveEntryTests
     End Sub
 
     <Fact>
-    Public Sub KMeansSplitsTwoSeparateGroups()
+    Public Sub KMeansSplitsTwoSeparateGroups_VariablesReadByNoFile()
         ' Values 0, 1, 2 and 10, 11, 12 in two clusters: {0, 1, 2} and {10, 11, 12}. The within
         ' sum of squares 2 + 2 = 4 against the total 36+25+16+16+25+36 = 154 (about the mean 6) is 400 / 154
         ' percent; the scaling by the standard deviation cancels in the ratio.
@@ -164,7 +159,6 @@ Public Class DescriptiveEntryTests
         SetField(km, "Limit", 2)
         SetField(km, "MinCases", 2)
         SetField(km, "ItemsPerPage", 1)
-        SetField(km, "_messages", Texts(99))
         Using panel As New BRAVATRO.PanelFrm()
             WithOutputWindow(Sub() WithColumn(80, New Double() {0, 1, 2, 10, 11, 12}, Sub() km.Run(8, Cells(160), panel)))
         End Using
@@ -204,7 +198,7 @@ Public Class DescriptiveEntryTests
     End Sub
 
     <Fact>
-    Public Sub RunsAboutTheMedianGiveTheHandZ()
+    Public Sub RunsAboutTheMedianGiveTheHandZ_Layout334NotInFiles()
         ' 1, 5, 2, 6, 3, 7 about the median 4: below, above, below, above, below, above, six runs
         ' of groups of 3 and 3. Expected runs 4 and variance 1.2, so z = (6 - 4) / Sqrt(1.2).
         Dim rs As New DescriptiveStats()
@@ -215,7 +209,6 @@ Public Class DescriptiveEntryTests
         Dim items(6) As ProbabilityCalculator.DistributionState
         items(2).Selected = True
         SetField(rs, "_items", items)
-        SetField(rs, "_rulers", New PlotData.RulerType(10) {})
         SetField(rs, "_heType", Report("Runs test"))
         SetField(rs, "_columnWidths", New Integer(4) {})
         Using panel As New BRAVATRO.PanelFrm()

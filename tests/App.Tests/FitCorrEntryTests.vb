@@ -49,7 +49,7 @@ Public Class FitCorrEntryTests
     End Function
 
     <Fact>
-    Public Sub PearsonCorrelationOfTwoColumns()
+    Public Sub PearsonCorrelationOfTwoColumns_Layout56NotInFiles()
         ' x = 1, 2, 3, 4 and y = 2, 1, 4, 3: Sxx = Syy = 5, Sxy = (-1.5)(-0.5) + (-0.5)(-1.5)
         ' + (0.5)(1.5) + (1.5)(0.5) = 3, r = 3 / 5 = 0.6. The data are their own ranks, so
         ' Spearman's r is 0.6 too. With r, p and n rows (box 6) on 4 - 2 = 2 df:
@@ -67,7 +67,6 @@ Public Class FitCorrEntryTests
         SetField(ca, "columnCount", 100)
         SetField(ca, "firstRow", 1) : SetField(ca, "lastRow", 4) : SetField(ca, "progressStep", 100)
         SetField(ca, "printCounts", New Integer(2) {})
-        SetField(ca, "messages", Enumerable.Repeat("", 21).ToArray())
         SetField(ca, "reportWriter", Report("Correlation"))
         SetField(ca, "varLabels", New String() {"", "x", "y"})
         WithSheet({New Object() {1, 2, 3, 4}, New Object() {2, 1, 4, 3}}, Sub(panel) ca.Run(56, records, panel))
@@ -81,7 +80,7 @@ Public Class FitCorrEntryTests
     End Sub
 
     <Fact>
-    Public Sub DemingSlopeOfOneGroup()
+    Public Sub DemingSlopeOfOneGroup_VariablesReadByNoFile()
         ' x = 0, 1, 2 and y = 0, 2, 2 with no replicates: Lambda = 1. Sxx = 2, Syy = 8/3, Sxy = 2,
         ' so b1 = (8/3 - 2 + sqrt((2/3)^2 + 4 * 2^2)) / (2 * 2) = 1.18046 and b0 = 4/3 - b1.
         Dim dw As New DemingReportWriter()
@@ -100,7 +99,7 @@ Public Class FitCorrEntryTests
     End Sub
 
     <Fact>
-    Public Sub CorrelogramOfTheResidualsOfAMeanModel()
+    Public Sub CorrelogramOfTheResidualsOfAMeanModel_Layout34NotInFiles()
         ' The series 1, 2, 3, 4, 5 with no AR or MA term and no mean removed: the forecasts are 0,
         ' the residuals the series itself, about its mean 3: c0 = 10 / 5 = 2, c1 = 4 / 5,
         ' c2 = -1 / 5, so r1 = 0.4 and r2 = -0.1; Ljung-Box Q(1) = 5 * 7 * 0.16 / 4 = 1.4,
@@ -114,9 +113,6 @@ Public Class FitCorrEntryTests
         SetField(arima, "ColumnFactor", 1) : SetField(arima, "Axis", 10)
         SetField(arima, "Alpha", 0.0001) : SetField(arima, "Beta", 0.05)
         SetField(arima, "Document", Report("Correlogram"))
-        ' The tab stops and labels are set by no fragment.
-        SetField(arima, "Rulers", New PlotData.RulerType(14) {})
-        SetField(arima, "_labels", Enumerable.Repeat("", 71).ToArray())
         ' Records 24 and 28 hold the two plots' settings (blank: the defaults), 25 and 29 their edit switches.
         Dim records = Cells(30, 0)
         records(24).Values(0) = "" : records(28).Values(0) = ""
@@ -136,7 +132,7 @@ Public Class FitCorrEntryTests
     End Sub
 
     <Fact>
-    Public Sub ScalingOfThreePointsOnALine()
+    Public Sub ScalingOfThreePointsOnALine_Layout52NotInFiles()
         ' The data window holds the dissimilarities of three points at 0, 1 and 2 (rows and
         ' columns 1 to 3): d12 = d23 = 1, d13 = 2. Double centring -D²/2 gives B = x xT with
         ' x = (-1, 0, 1), whose one nonzero eigenvalue is 1 + 0 + 1 = 2.
@@ -148,10 +144,8 @@ Public Class FitCorrEntryTests
         SetField(mds, "Method", 0) : SetField(mds, "Column", 1)
         SetField(mds, "BaseLines", 1) : SetField(mds, "Pivot", 1) : SetField(mds, "Columns", 1)
         SetField(mds, "Generation", 50) : SetField(mds, "Cost", 0.000001) : SetField(mds, "SumSquares", 0.000001)
-        SetField(mds, "Labels", Enumerable.Repeat("", 101).ToArray())
         SetField(mds, "Header", Report("Scaling"))
         SetField(mds, "Aliases", New String() {"", "a", "b", "c"})
-        SetField(mds, "Rulers", New PlotData.RulerType(9) {})
         ' The plots' edit switch and settings: records 1 and 2 here.
         SetField(mds, "Step", 1) : SetField(mds, "Kind", 2)
         Dim records = Cells(100, 0)

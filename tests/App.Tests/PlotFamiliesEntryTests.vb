@@ -13,7 +13,7 @@ Public Class PlotFamiliesEntryTests
     End Sub
 
     <Fact>
-    Public Sub SideBySideBarsOneChartPerSecondFactorLevel()
+    Public Sub SideBySideBarsOneChartPerSecondFactorLevel_Layout87NotInFiles()
         ChartMetafileTests.LoadChartDefaults()
         ' Cell means X(level of factor 2, level of factor 1): 2 levels of factor 2, 3 of factor 1.
         Dim x(2, 3) As Double
@@ -55,7 +55,7 @@ Public Class PlotFamiliesEntryTests
         End Try
     End Sub
     <Fact>
-    Public Sub CrossCorrelationsOfTwoColumns()
+    Public Sub CrossCorrelationsOfTwoColumns_Layout37NotInFiles()
         ChartMetafileTests.LoadChartDefaults()
         ' X = 1..5 in column 60, Y = 3, 1, 4, 1, 5 in column 61. Deviations: x -2, -1, 0, 1, 2 (sum of
         ' squares 10), y 0.2, -1.8, 1.2, -1.8, 2.2 (12.8); denominator Sqrt(128) = 11.3137.
@@ -72,8 +72,6 @@ Public Class PlotFamiliesEntryTests
         SetField(plotter, "yColumn", 61)
         SetField(plotter, "maxRows", 5)
         SetField(plotter, "maxLag", 1)
-        SetField(plotter, "rulers", New PlotData.RulerType(6) {})
-        SetField(plotter, "messages", New String(12) {})
         ' The report's page title, as the panel's start leaves it.
         Dim he As New PlotData.HeType
         he.PageTitle.Title = "T"
@@ -111,7 +109,7 @@ Public Class PlotFamiliesEntryTests
         Assert.Equal(-0.22981, lags(2), 5)
     End Sub
     <Fact>
-    Public Sub TwoSampleBoxPlotOfTwoColumns()
+    Public Sub TwoSampleBoxPlotOfTwoColumns_VariablesReadByNoFile()
         ChartMetafileTests.LoadChartDefaults()
         ' Group 1 = 4, 1, 3, 2 in column 60, group 2 = 10, 30, 20 in column 61 (its row 4 empty).
         ' Sorted: 1, 2, 3, 4 (median (2 + 3) / 2 = 2.5, mean 2.5) and 10, 20, 30 (median 20, mean 20).
@@ -128,13 +126,7 @@ Public Class PlotFamiliesEntryTests
         SetField(builder, "_startIndex", 1)
         SetField(builder, "_endIndex", 4)
         SetField(builder, "_sampleCount", 4)
-        Dim notes(89) As String
-        For i As Integer = 0 To 89
-            notes(i) = "n"
-        Next
-        SetField(builder, "_labels", notes)
         SetField(builder, "_boxPlotSeries", New Network.PairedStatistic(0) {})
-        SetField(builder, "_rulers", New PlotData.RulerType(12) {})
         Dim he As New PlotData.HeType
         he.PageTitle.Title = "T"
         he.FirstTopTitle = 1

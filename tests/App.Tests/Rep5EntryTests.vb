@@ -15,11 +15,10 @@ Public Class Rep5EntryTests
     End Function
 
     <Fact>
-    Public Sub ContrastOfTwoEstimatesIsTheirWeightedSum()
+    Public Sub ContrastOfTwoEstimatesIsTheirWeightedSum_Layout84NotInFiles()
         ' Estimates a = 2 and b = 3 (column 1 of rows 2 and 3), contrast a - b with target 0:
         ' 1 * 2 + (-1) * 3 = -1, the estimates table's total and the contrast's value.
         Dim rb As New ReportBuilder()
-        SetField(rb, "messages", Texts(30))
         SetField(rb, "formats", New String() {"", "0.###", "0.###", "0.###", "0.###"})
         SetField(rb, "validRowsCount", 2) : SetField(rb, "rowTermCount", 2)
         SetField(rb, "rowTerms", New Integer() {0, 1, 2}) : SetField(rb, "columnTerms", New Integer() {0, 1, 2})
@@ -34,13 +33,12 @@ Public Class Rep5EntryTests
         Assert.Contains(vbTab & "0" & vbTab & "-1" & vbTab & "a" & StringTable2.GetText(171998) & "b", text)
     End Sub
     <Fact>
-    Public Sub CanonicalCorrelationOfOnePairIsTheirCorrelation()
+    Public Sub CanonicalCorrelationOfOnePairIsTheirCorrelation_Layout44NotInFiles()
         ' x = 1, 2, 3 and y = 1, 3, 2 (columns 50 and 51): deviations -1, 0, 1 and -1, 1, 0 give
         ' Sxy = 1, Sxx = Syy = 2, r = 1 / 2 = 0.5. With one variable in each set the canonical
         ' correlation is |r| = 0.5. The variable lists (rows x, y against columns x, y) and the
         ' tolerance are set up by no fragment, so they are set here.
         Dim rb As New ReportBuilder3()
-        SetField(rb, "Messages", Texts(100))
         SetField(rb, "ColumnSpecs", Columns(50, 51, 50, 51)) : SetField(rb, "DataRows", New Object(60) {})
         SetField(rb, "ModelCount", 3) : SetField(rb, "CandidateCount", 4)
         SetField(rb, "PredictorCount", 2) : SetField(rb, "ObservationCount", 2)
@@ -66,13 +64,12 @@ Public Class Rep5EntryTests
     End Function
 
     <Fact>
-    Public Sub StepwiseFirstStepGivesTheEnteringVariablesT()
+    Public Sub StepwiseFirstStepGivesTheEnteringVariablesT_Layout61NotInFiles()
         ' y on x with x = 1, 2, 3 and y = 1, 3, 2: SST = 2, Sxy = 1, Sxx = 2, so x would explain
         ' 1^2 / 2 = 0.5, leaving 1.5 on 3 - 2 = 1 df: F = 0.5 / 1.5 = 1/3, t = Sqrt(1/3) = 0.5774.
         ' The empty model's root MSE is Sqrt(2 / 2) = 1. The variable lists are read by no
         ' fragment, so they are set here.
         Dim pr As New ProfileReport()
-        SetField(pr, "messages", Texts(100))
         SetField(pr, "varCount", 1) : SetField(pr, "totalVarCount", 2)
         SetField(pr, "columnIds", New Integer() {0, 50, 51}) : SetField(pr, "valueRecords", Columns(50, 51))
         SetField(pr, "rowOffset", 2) : SetField(pr, "maxColumn", 60)
@@ -201,7 +198,7 @@ Public Class Rep5EntryTests
         End Try
     End Sub
     <Fact>
-    Public Sub ComponentRegressionOfOnePredictorIsItsLeastSquaresLine()
+    Public Sub ComponentRegressionOfOnePredictorIsItsLeastSquaresLine_Layout98NotInFiles()
         ' y on x with x = 1, 2, 3 and y = 1, 3, 2: r = 0.5 and both sums of squares 2, so the one
         ' component gives the slope 0.5 * Sqrt(2 / 2) = 0.5, the intercept 2 - 0.5 * 2 = 1,
         ' R^2 = 0.25, and in the table a regression SS of 0.25 * 2 = 0.5 on 1 df. The variable list,
@@ -211,7 +208,6 @@ Public Class Rep5EntryTests
         Dim he As New PlotData.HeType
         he.PageTitle.Title = "Components" : he.FirstTopTitle = 1
         Dim rb As New ReportBuilder15()
-        SetField(rb, "_labels2", Texts(200))
         SetField(rb, "_variable", 2) : SetField(rb, "_column", 2) : SetField(rb, "_dataCount", 1)
         SetField(rb, "_pivot", 60) : SetField(rb, "_bottom", 3) : SetField(rb, "_increment", 2)
         SetField(rb, "_valueRows", Columns(50, 51)) : SetField(rb, "_factors", factors)
@@ -223,11 +219,11 @@ Public Class Rep5EntryTests
         Dim fit = CType(GetField(rb, "_clusters"), StatTypes.ChartSeries())(1)
         Assert.Equal(0.5, fit.Coefficients(1), 9)
         Assert.Equal(1.0, fit.Coefficients(0), 9)
-        Assert.Contains("m19" & vbTab & "1" & vbTab & "0.5" & vbTab & "0.5", text)
-        Assert.Contains("m30" & vbTab & "0.25", text)
+        Assert.Contains(vbLf & vbTab & "1" & vbTab & "0.5" & vbTab & "0.5", text)
+        Assert.Contains(vbLf & vbTab & "0.25", text)
     End Sub
     <Fact>
-    Public Sub RidgeConstantShrinksTheStandardizedSlope()
+    Public Sub RidgeConstantShrinksTheStandardizedSlope_Layout97NotInFiles()
         ' y on x with x = 1, 2, 3 and y = 1, 3, 2 (r = 0.5, both sums of squares 2), ridge
         ' constant k = 1: the correlation matrix's one eigenvalue is 1, so the standardized slope
         ' 0.5 shrinks by 1 / (1 + 1) to 0.25; slope 0.25 * Sqrt(2 / 2) = 0.25, intercept
@@ -241,7 +237,6 @@ Public Class Rep5EntryTests
         Dim he As New PlotData.HeType
         he.PageTitle.Title = "Ridge" : he.FirstTopTitle = 1
         Dim rb As New ReportBuilder2()
-        SetField(rb, "Labels", Texts(200))
         SetField(rb, "LastGroupIndex", 2) : SetField(rb, "_lastCellIndex", 60)
         SetField(rb, "_sampleCount", 3) : SetField(rb, "_dataColumnCount", 2)
         SetField(rb, "_valueBuffer", Columns(50, 51)) : SetField(rb, "_factors", factors)
@@ -258,7 +253,7 @@ Public Class Rep5EntryTests
         Dim fit = CType(GetField(rb, "Cells"), StatTypes.ChartSeries())(1)
         Assert.Equal(0.25, fit.Coefficients(1), 9)
         Assert.Equal(1.5, fit.Coefficients(0), 9)
-        Assert.Contains("m19" & vbTab & "1" & vbTab & "0.25" & vbTab & "0.25", text)
-        Assert.Contains("m30" & vbTab & "0.125", text)
+        Assert.Contains(vbLf & vbTab & "1" & vbTab & "0.25" & vbTab & "0.25", text)
+        Assert.Contains(vbLf & vbTab & "0.125", text)
     End Sub
 End Class

@@ -42,7 +42,6 @@ Public Class ReportBuilder12Tests
         Dim records = Cells(800)
         records(1).Values(0) = "53" : records(2).Values(0) = "52" : records(75).Values(0) = 1
         Dim rb As New ReportBuilder12()
-        SetField(rb, "_messageTexts", Texts(99))
         Dim frm As New BRAVATRO.OutputFrm(DpiScaler.SizeMode.Normal, 1)
         frm.StartOutputFrm()
         Dim previous As BRAVATRO.OutputFrm = ReportSettings.EditorHost

@@ -316,6 +316,8 @@ Partial Friend NotInheritable Class ActiveSetSolver
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         Entries = Records
         Panel = Frm
+        ReDim Rulers(7)
+        LookupTables.RouteByCode(ProcIdNum, Labels)
         ' The steps run in the order their values need: the model and the data (LoadVariables),
         ' the start values held within their bounds, the fit, the covariance matrix, the report,
         ' the predicted values and bands, then the plots. A stage that fails says so only

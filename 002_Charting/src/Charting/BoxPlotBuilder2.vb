@@ -349,6 +349,8 @@ Partial Friend NotInheritable Class BoxPlotBuilder2
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         _columns = Records
         _panel = Frm
+        ReDim _rulers(12)
+        LookupTables.RouteByCode(ProcIdNum, _labels)
         If _breakParams.NumVars = 0 Then
             ReadGroupedRows()
         Else

@@ -311,6 +311,8 @@ Friend NotInheritable Partial Class ClusterAnalysis3
 	Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
 		Sections = Records
 		Panel = Frm
+		ReDim Rulers(9)
+		LookupTables.RouteByCode(ProcIdNum, Labels)
 		' The pair values are read (or computed) before the scaling fits them.
 		ComputeClusters()
 		Initialize()

@@ -337,6 +337,8 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         _sectionEntries = Records
         _panel = Frm
+        ReDim _rulers(6)
+        LookupTables.RouteByCode(ProcIdNum, _messages)
         ' Each step reports failure only through _errorMessage, so the run stops at the first
         ' step that leaves one. RunAnalysis estimates the effects from the last fit, so it follows
         ' the fits by order while Combined holds the highest order (for up to four factors the

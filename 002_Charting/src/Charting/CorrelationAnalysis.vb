@@ -683,6 +683,7 @@ Friend NotInheritable Class CorrelationAnalysis
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         dataRecords = Records
         panel = Frm
+        LookupTables.RouteByCode(ProcIdNum, messages)
         ' SetRulers fills stops 1 and 2; nothing else sizes the array.
         ReDim rulers(2)
         SetRulers()

@@ -366,6 +366,8 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
 		Entries = Records
 		Panel = Frm
+		ReDim Rulers(14)
+		LookupTables.RouteByCode(ProcIdNum, _labels)
 		' The series is read, its trend found and differenced before the fit (Initialize); the
 		' forecast step leaves the residuals whose correlations the table reports.
 		ComputeRanks()

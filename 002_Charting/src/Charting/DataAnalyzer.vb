@@ -320,6 +320,8 @@ Partial Friend NotInheritable Class DataAnalyzer
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         SectionItems = Records
         _panel = Frm
+        ReDim _rulers(9)
+        LookupTables.RouteByCode(ProcIdNum, _messages)
         RunAnalysis()
         WriteReport()
     End Sub

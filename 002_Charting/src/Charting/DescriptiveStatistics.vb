@@ -315,6 +315,7 @@ Partial Friend NotInheritable Class DescriptiveStatistics
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         ParameterRows = Records
         Panel = Frm
+        LookupTables.RouteByCode(ProcIdNum, Messages)
         LoadVariableData()
         RefreshReport()
     End Sub

@@ -92,6 +92,7 @@ Partial Friend NotInheritable Class DescriptiveStats
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         _annotations = Records
         _panel = Frm
+        ReDim _rulers(9)
         ' One pass per displayed column: the column is computed, then its sections are written.
         For d As Integer = 1 To _passCount
             ApplyVariableFormat(d)

@@ -358,6 +358,8 @@ Partial Friend NotInheritable Class GridBuilder
     ''' </summary>
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         Panel = Frm
+        ReDim Rulers(16)
+        LookupTables.RouteByCode(ProcIdNum, SectionTitles)
         InitializeFlaggedSections()
         SetPttHeader()
         RunDesignCheck()

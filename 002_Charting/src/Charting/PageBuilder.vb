@@ -247,6 +247,7 @@ Partial Friend NotInheritable Class PageBuilder
    Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
        PlotVariables = Records
        Panel = Frm
+       LookupTables.RouteByCode(ProcIdNum, _labelNames)
        ComputeCovariance()
        RunAnalysis()
    End Sub

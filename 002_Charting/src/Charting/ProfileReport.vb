@@ -1133,6 +1133,7 @@ Friend NotInheritable Class ProfileReport
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         dataRecords = Records
         panel = Frm
+        LookupTables.RouteByCode(ProcIdNum, messages)
         ' Rulers 1 to 10 (DefineRulers sets their stops); nothing else sizes the array.
         ReDim rulers(10)
         DefineRulers()

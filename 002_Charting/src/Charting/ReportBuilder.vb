@@ -522,6 +522,7 @@ Friend NotInheritable Class ReportBuilder
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         dataRecords = Records
         panel = Frm
+        LookupTables.RouteByCode(ProcIdNum, messages)
         ' Rulers 1 to 4 (SetRulers sets their stops); nothing else sizes the array.
         ReDim rulers(4)
         SetRulers()

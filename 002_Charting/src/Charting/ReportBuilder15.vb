@@ -321,6 +321,7 @@ Namespace Charting
         Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
             _items = Records
             _panel = Frm
+            LookupTables.RouteByCode(ProcIdNum, _labels2)
             ' Rulers 1 to 9 of the report's tables; no fragment sets their tab stops, so the tables
             ' keep the document's default tabs.
             ReDim _rulers(9)

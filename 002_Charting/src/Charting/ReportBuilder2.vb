@@ -289,6 +289,7 @@ Partial Friend NotInheritable Class ReportBuilder2
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         ResultRows = Records
         _panelForm = Frm
+        LookupTables.RouteByCode(ProcIdNum, Labels)
         ' Rulers 1 to 9 of the report's tables; no fragment sets their tab stops, so the tables
         ' keep the document's default tabs.
         ReDim _rulers(9)

@@ -386,6 +386,8 @@ Partial Friend NotInheritable Class ReportBuilder3
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         _plotSeriesArray = Records
         OutputPanel = Frm
+        ReDim Rulers(8)
+        LookupTables.RouteByCode(ProcIdNum, Messages)
         BuildSubMatrices()
         OrthogonalizeBasis()
         DecomposeMatrix()

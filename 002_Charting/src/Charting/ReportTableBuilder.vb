@@ -299,6 +299,8 @@ Namespace Charting
         Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
             PlotCells = Records
             Panel = Frm
+            ReDim _rulers(6)
+            LookupTables.RouteByCode(ProcIdNum, _labels)
             ' Each step reads what the steps before it leave (the signs, the blocks, the base factor
             ' count, the effect labels and generators, the effects, the error variance); a step that
             ' fails leaves its message in DataSetName, which ends the run in the notes.

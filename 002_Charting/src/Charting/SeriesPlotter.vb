@@ -441,6 +441,8 @@ Namespace Charting
         Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
             dataRecords = Records
             panel = Frm
+            ReDim rulers(6)
+            LookupTables.RouteByCode(ProcIdNum, messages)
             LoadData()
             ComputeCorrelations()
             PlotCrossCorrelations()
