@@ -89,7 +89,6 @@ Public Class FitCorrEntryTests
         ReDim reg.YVars(1), reg.XVars(1)
         reg.YVars(1).Var.VarNo = 61 : reg.XVars(1).Var.VarNo = 60
         SetField(dw, "_regression", reg)
-        SetField(dw, "Document", Report("Deming"))
         WithSheet({New Object() {0, 1, 2}, New Object() {0, 2, 2}}, Sub(panel) dw.Run(308, Cells(20, 0), panel))
         Dim fit = CType(GetField(dw, "_regression"), DemingModel.DemingRegType)
         Dim b1 As Double = (2.0 / 3.0 + Math.Sqrt(4.0 / 9.0 + 16.0)) / 4.0
@@ -144,7 +143,6 @@ Public Class FitCorrEntryTests
         SetField(mds, "Method", 0) : SetField(mds, "Column", 1)
         SetField(mds, "BaseLines", 1) : SetField(mds, "Pivot", 1) : SetField(mds, "Columns", 1)
         SetField(mds, "Generation", 50) : SetField(mds, "Cost", 0.000001) : SetField(mds, "SumSquares", 0.000001)
-        SetField(mds, "Header", Report("Scaling"))
         SetField(mds, "Aliases", New String() {"", "a", "b", "c"})
         ' The plots' edit switch and settings: records 1 and 2 here.
         SetField(mds, "Step", 1) : SetField(mds, "Kind", 2)
@@ -180,7 +178,6 @@ Public Class FitCorrEntryTests
         For i As Integer = 84 To 86
             records(i).Values(0) = ""
         Next
-        SetField(fw, "_document", Report("Curve fit"))
         Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
         Dim first, last As Object
         Dim text = WithSheet({New Object() {1, 2, 3, 4}, New Object() {3, 4, 6, 8}, New Object() {"", "", "", ""}},
@@ -215,7 +212,6 @@ Public Class FitCorrEntryTests
         For i As Integer = 83 To 86
             records(i).Values(0) = ""
         Next
-        SetField(fw, "_document", Report("Rational fit"))
         Dim text = WithSheet({New Object() {0, 1, 2, 3}, New Object() {1, 1.5, 5 / 3, 1.75}}, Sub(panel) fw.Run(356, records, panel))
         Assert.Contains(vbTab & "3" & vbTab & "9.0903" & vbTab & "3.0301", text)
         Assert.Contains(vbTab & "1" & vbTab & "0.0000" & vbTab & "0.0000", text)
