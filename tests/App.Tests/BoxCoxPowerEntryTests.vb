@@ -9,7 +9,7 @@ Public Class BoxCoxPowerEntryTests
     End Function
 
     <Fact>
-    Public Sub BoxCoxLambdaOfARegressionOnTheLogLineIsZero()
+    Public Sub BoxCoxLambdaOfARegressionOnTheLogLineIsZero_VariablesReadByNoFile()
         ' Y = 2^X at X = -2, -1, 1, 2: Y 1/4, 1/2, 2, 4, geometric mean 1. At λ = 0 the scaled
         ' values are ln Y = X ln 2, a straight line in X: residual SS 0, the smallest. At λ = 1 the
         ' values are Y - 1: Sxx = 10, Sxy = -0.5 - 0.5 + 2 + 8 = 9, Syy = 20.3125 - 4 * 1.6875^2 =
@@ -47,7 +47,7 @@ Public Class BoxCoxPowerEntryTests
     End Sub
 
     <Fact>
-    Public Sub SampleSizeOfOneProportionReachingNinetyPercentPower()
+    Public Sub SampleSizeOfOneProportionReachingNinetyPercentPower_Layout375NotInFiles()
         ' H0 P0 = 0.5 against P1 = 0.7, one-sided alpha 0.05, beta 0.1 (power 0.9), normal
         ' approximation: power(n) = 1 - Phi((Sqrt(n) (0.5 - 0.7) + 1.644854 * 0.5) / Sqrt(0.21)).
         ' n = 49: Phi((-1.4 + 0.822427) / 0.458258) = Phi(-1.26037) = 0.10377, power 0.89623;

@@ -8,7 +8,7 @@ Public Class LaunchersTests
     End Class
 
     <Fact>
-    Public Sub PieChartSlicesSweepTheirShareFromTwelveOClock()
+    Public Sub PieChartSlicesSweepTheirShareFromTwelveOClock_Layout89NotInFiles()
         ChartMetafileTests.LoadChartDefaults()
         Dim values() As Double = {0, 25, 25, 50}
         Dim names() As String = {"", "A", "B", "C"}
@@ -60,7 +60,7 @@ Public Class LaunchersTests
     End Sub
 
     <Fact>
-    Public Sub SurfacePlotHandsItsGridToTheChart()
+    Public Sub SurfacePlotHandsItsGridToTheChart_Layout92NotInFiles()
         ChartMetafileTests.LoadChartDefaults()
         ' A 2 by 2 grid given in shuffled rows: Z = X + 10 Y.
         Dim xyz(4) As ChartStructures.PlotArrayType
