@@ -90,6 +90,7 @@ Partial Friend NotInheritable Class DemingReportWriter
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         _columnDefinitions = Records
         _panelForm = Frm
+        ReDim _rulers(8)
         RunRegression()
         WriteSupportVectors()
         WriteGroupedReport()

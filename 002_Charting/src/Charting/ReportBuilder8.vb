@@ -179,6 +179,7 @@ Partial Friend NotInheritable Class ReportBuilder8
     Public Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         Tags = Records
         Panel = Frm
+        ReDim _rulers(8)
         ' BuildReport2 reads the rows into the two sequences and computes the intervals every
         ' table and plot prints, so it runs first; a message it leaves in Subtitle ends the run.
         ReDim Cells(2)
