@@ -17,7 +17,7 @@ Namespace Charting
                 Case 21 : e = BlankTable(80)
                 Case 27 : e = BlankTable(15)
                 Case 28 : e = BlankTable(95)
-                Case 34 : e = BlankTable(70)
+                Case 34 : e = BlankTable(68)
                 Case 37 : e = BlankTable(12)
             End Select
         End Sub
