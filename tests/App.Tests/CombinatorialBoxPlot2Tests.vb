@@ -1,8 +1,8 @@
 Imports System.Linq
 Imports Charting
 
-' The panel set-up of these two procedures (their messages and inputs) is in no file, so the
-' tests set those inputs and run the procedure's entry or its own steps.
+' No file reads the inputs of these two procedures from the panel's records, so the tests set
+' those inputs and run the procedure's entry.
 Public Class CombinatorialBoxPlot2Tests
     <Fact>
     Public Sub IndependenceFitOfATwoByTwoTableGivesThePearsonChiSquare_VariablesReadByNoFile()
@@ -61,9 +61,9 @@ Public Class CombinatorialBoxPlot2Tests
     End Sub
 
     <Fact>
-    Public Sub FactorGroupsSplitAColumnByTheGroupingValue()
+    Public Sub FactorGroupsSplitAColumnByTheGroupingValue_VariablesReadByNoFile()
         ' Rows 1 to 5 of columns 83 (values 1, 4, 2, 8, 6) and 84 (groups a, b, a, b, a): group a
-        ' holds 1, 2, 6 (N 3, sum 9), group b 4, 8 (N 2, sum 12).
+        ' holds 1, 2, 6 (N 3, mean 3), group b 4, 8 (N 2, mean 6).
         Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
         Dim values() As Double = {1, 4, 2, 8, 6}
         Dim groups() As String = {"a", "b", "a", "b", "a"}
@@ -82,28 +82,26 @@ Public Class CombinatorialBoxPlot2Tests
         Dim bp As New PlotData.BreakParmType
         bp.NumVars = 1
         Dim b As New BoxPlotBuilder2()
-        Using panel As New BRAVATRO.PanelFrm()
-            SetField(b, "_panel", panel)
-            SetField(b, "_labels", Enumerable.Repeat("", 100).ToArray())
-            SetField(b, "_factorsAll", y)
-            SetField(b, "_factorsOne", g)
-            SetField(b, "_breakTable", table)
-            SetField(b, "_breakParams", bp)
-            SetField(b, "_groupOneCode", 1)
-            SetField(b, "_groupTwoCode", 2)
-            SetField(b, "_startIndex", 1)
-            SetField(b, "_endIndex", 5)
-            SetField(b, "_sampleCount", 5)
-            RunStep(b, "ReadFactorGroups")
-        End Using
+        SetField(b, "_factorsAll", y)
+        SetField(b, "_factorsOne", g)
+        SetField(b, "_breakTable", table)
+        SetField(b, "_breakParams", bp)
+        SetField(b, "_groupOneCode", 1)
+        SetField(b, "_groupTwoCode", 2)
+        SetField(b, "_startIndex", 1)
+        SetField(b, "_endIndex", 5)
+        SetField(b, "_sampleCount", 5)
+        SetField(b, "_boxPlotSeries", New Network.PairedStatistic(0) {})
+        SetField(b, "_heType", Report("Box plot"))
+        ReportText(Sub(panel) b.Run(12, Cells(40), panel))
         For r As Integer = 1 To 5
             ExportHelpers.SetCellValueSafe(sheet, r, 83, "")
             ExportHelpers.SetCellValueSafe(sheet, r, 84, "")
         Next
         Dim one = CType(GetField(b, "_groupOneStats"), TestResultTypes.MeanType)
         Dim two = CType(GetField(b, "_groupTwoStats"), TestResultTypes.MeanType)
-        Assert.Equal(3.0, one.N) : Assert.Equal(9.0, one.Mean)
-        Assert.Equal(2.0, two.N) : Assert.Equal(12.0, two.Mean)
+        Assert.Equal(3.0, one.N) : Assert.Equal(3.0, one.Mean)
+        Assert.Equal(2.0, two.N) : Assert.Equal(6.0, two.Mean)
         Assert.Equal("G=b", CStr(GetField(b, "_breakLineTwo")))
     End Sub
 End Class
