@@ -18,6 +18,14 @@ Namespace Charting
             Select Case d
                 Case 321, 323 To 330 : top = 139 ' the X-bar/R and capability classes (ControlChartBuilder reads 139)
                 Case 322 : top = 206 ' ChartDataBuilder's export-name separator
+                Case 21 : top = 80 ' PageBuilder
+                Case 27 : top = 15 ' ReportTableBuilder
+                Case 28 : top = 95
+                Case 34 : top = 68 ' CorrelogramReport
+                Case 37 : top = 12 ' SeriesPlotter
+                Case 61 : top = 77 ' ProfileReport
+                Case 84 : top = 23 ' ReportBuilder
+                Case 97, 98 : top = 169 ' ReportBuilder2, ReportBuilder15
             End Select
             If top < 0 Then Exit Sub
             ReDim e(top)
