@@ -66,4 +66,19 @@ Public Class DataDialogJobsTests
         Dim pair As String = StringTable2.GetText(180058)
         Assert.Equal("1" & pair & "Low" & ValueModule.DefaultCode & "2" & pair & "High", info.ValueLabel)
     End Sub
+
+    <Fact>
+    Public Sub TheVariablePickerListsTheNamesTypedInTheVariableSheet()
+        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
+        grid.ResetWorkbook()
+        grid.GrdFrmLoadedFlag = True
+        ' Typed into the name row of the variable sheet: the sheet's change handler checks each name.
+        grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 0, "Height")
+        grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 1, "Weight")
+        ' The picker as the transformation commands open it (VarSelFrm.PromptForVariable).
+        Using picker As New BRAVATRO.VarSelFrm("0", False, True, "", "", grid, True, ImportSettings.VariableField.Header2)
+            Assert.Contains("Height", picker.ItemValues(1))
+            Assert.Contains("Weight", picker.ItemValues(2))
+        End Using
+    End Sub
 End Class

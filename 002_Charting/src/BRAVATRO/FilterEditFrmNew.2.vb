@@ -124,7 +124,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
                 ' Only the first matching condition is preselected. If none matches, condition 1
                 ' stays selected.
                 If _conditionCount > 0 And OneGotIt = False Then
-                    If UCase(_currentFilter.Conditions(VAR).VarName) = ReportSettings.ContinuousVarList(_conditionCount) Then
+                    If UCase(_currentFilter.Conditions(VAR).VarName) = ReportSettings.UpperVarNames(_conditionCount) Then
                         _selectedConditionIndex = VAR
                         OneGotIt = True
                     End If

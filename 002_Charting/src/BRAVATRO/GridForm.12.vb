@@ -232,11 +232,11 @@ Partial Public NotInheritable Class GridForm
 DoLoop1:
         MatchFound = 0
 
-        ' Page names are 1-based. If SortColumnIndex is zero or less, nothing is compared and HD
+        ' Variable names are 1-based. If SortColumnIndex is zero or less, nothing is compared and HD
         ' is left as it is.
         For I = 1 To ReportSettings.SortColumnIndex
 
-            If HD = ReportSettings.PageHeaders(I) Then
+            If HD = ReportSettings.VarNames(I) Then
                 ' The result lies between 65 and 90 ('A' to 'Z'). For example, 0.5 * 25 = 12.5,
                 ' which CInt rounds to 12, giving 77 ('M').
                 HD = HD & Chr((CInt(RandomSource.NextSingle() * 25) + 65))

@@ -184,6 +184,8 @@ Partial Public NotInheritable Class GridForm
 
             VarInfoSheet.ColumnCount = DataSheet.ColumnCount
             VarInfoSheetVertical.RowCount = VarInfoSheet.ColumnCount
+            ' The name lists the dialogs read, one per (empty) variable.
+            ExportHelpers.SaveVariableInfo(True)
 
             UpdateStatusLabels()
 

@@ -121,6 +121,8 @@ Partial Public NotInheritable Class GridForm
         ReDim Preserve ReportSettings.CurrOneVar(ReportSettings.SortColumnIndex)
         ReDim Preserve ReportSettings.CurrCol(ReportSettings.SortColumnIndex)
         ReDim Preserve ReportSettings.ColumnKinds(ReportSettings.SortColumnIndex)
+        ' The name lists follow the grown count before the new columns are named and checked.
+        ExportHelpers.SaveVariableInfo(False)
         ' Walks downward from the new last index, so each source CurrCol(I - NumCols) is read
         ' before it is overwritten. The ReDim above has already grown the arrays.
         For I As Integer = ReportSettings.SortColumnIndex To LastCol Step -1

@@ -58,7 +58,7 @@ Public Class NoteFrm
             _varInfoIndex = ExportHelpers.GetActiveIndex()
             ExportHelpers.ReadVarInfoField(ImportSettings.VariableField.Label3, _varInfoIndex, VarInfo)
             TextBox_Note.Text = VarInfo.Note
-            HeadingUnderline_VarName.LabelText = StringTable2.GetText(285181) & _varInfoIndex & StringTable2.GetText(49368) & FormatHelpers.CleanText(AppHelpers.LimitLength(ReportSettings.VariableNames(_varInfoIndex), 20), False) & StringTable2.GetText(36886)
+            HeadingUnderline_VarName.LabelText = StringTable2.GetText(285181) & _varInfoIndex & StringTable2.GetText(49368) & FormatHelpers.CleanText(AppHelpers.LimitLength(ReportSettings.VarNames(_varInfoIndex), 20), False) & StringTable2.GetText(36886)
             Label_Note.Text = StringTable2.GetText(17534)
         End If
 
@@ -70,7 +70,7 @@ Public Class NoteFrm
         EditDatabaseNoteMode = False
         Label_Note.Text = StringTable2.GetText(17534)
         ExportHelpers.ReadVarInfoField(ImportSettings.VariableField.Label3, _varInfoIndex, VarInfo)
-        HeadingUnderline_VarName.LabelText = StringTable2.GetText(285181) & _varInfoIndex & StringTable2.GetText(49368) & FormatHelpers.CleanText(AppHelpers.LimitLength(ReportSettings.VariableNames(_varInfoIndex), 20), False) & StringTable2.GetText(36886)
+        HeadingUnderline_VarName.LabelText = StringTable2.GetText(285181) & _varInfoIndex & StringTable2.GetText(49368) & FormatHelpers.CleanText(AppHelpers.LimitLength(ReportSettings.VarNames(_varInfoIndex), 20), False) & StringTable2.GetText(36886)
         TextBox_Note.Text = VarInfo.Note
         Label_Info.Text = StringTable2.GetText(285214)
         ' Blocks until closed; the note is stored only through Btn_OK_Click.

@@ -41,7 +41,8 @@ Partial Module ExportHelpers
     ''' <summary>
     ''' Reads the variables' names (and with includeLabels their labels) back from the variable
     ''' sheet into the name lists the filter, formula and procedure code look names up in, after
-    ''' variables were added, removed or renamed. Lists are 1-based.
+    ''' variables were added, removed or renamed; ColumnLabels takes each variable's label, or its
+    ''' name when it has none. Lists are 1-based.
     ''' </summary>
     Public Sub SaveVariableInfo(ByVal includeLabels As Boolean)
         Dim count As Integer = ReportSettings.SortColumnIndex
@@ -49,13 +50,15 @@ Partial Module ExportHelpers
         ReDim ReportSettings.UpperVarNames(count)
         ReDim ReportSettings.ColumnNames(count)
         ReDim Tolerances.UpperColumnLabels(count)
+        ReDim ReportSettings.ColumnLabels(count)
         If includeLabels Then ReDim ReportSettings.VariableLabels(count)
         For col As Integer = 1 To count
-            Dim name As String = CStr(GetFieldValue(ImportSettings.VariableField.Column2, col))
+            Dim name As String = CStr(GetFieldValue(ImportSettings.VariableField.Column2, col)) & ""
             ReportSettings.VarNames(col) = name
             ReportSettings.ColumnNames(col) = name
             ReportSettings.UpperVarNames(col) = UCase(name)
             Tolerances.UpperColumnLabels(col) = UCase(name)
+            ReportSettings.ColumnLabels(col) = If(GetVariableLabel(col) <> "", GetVariableLabel(col), name)
             If includeLabels Then ReportSettings.VariableLabels(col) = GetVariableLabel(col)
         Next col
     End Sub
@@ -83,17 +86,15 @@ Namespace Charting
 Partial Module ExportHelpers
 
     ''' <summary>
-    ''' Readies the lists a text's variable names are replaced from: the names (SaveVariableInfo),
-    ''' each variable's label (its name when it has none) in ColumnLabels, and in ColumnOrder the
+    ''' Readies the lists a text's variable names are replaced from: the names and, in
+    ''' ColumnLabels, the labels (SaveVariableInfo), and in ColumnOrder the
     ''' variables longest name first, so a name is never replaced inside a longer one.
     ''' </summary>
     Public Sub FSR_SaveVariables()
         SaveVariableInfo(True)
         Dim count As Integer = ReportSettings.SortColumnIndex
-        ReDim ReportSettings.ColumnLabels(count)
         Dim order As New List(Of Integer)
         For col As Integer = 1 To count
-            ReportSettings.ColumnLabels(col) = If(ReportSettings.VariableLabels(col) <> "", ReportSettings.VariableLabels(col), ReportSettings.ColumnNames(col))
             order.Add(col)
         Next col
         order.Sort(Function(a As Integer, b As Integer)

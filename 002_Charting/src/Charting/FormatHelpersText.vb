@@ -320,7 +320,7 @@ Partial Module FormatHelpers
     Public Function JoinVariableNames(ByVal count As Integer, ByVal varNumbers() As Integer) As String
         Dim names As New List(Of String)
         For i As Integer = 1 To count
-            names.Add(ReportSettings.VariableNames(varNumbers(i)))
+            names.Add(ReportSettings.VarNames(varNumbers(i)))
         Next i
         Return String.Join(", ", names)
     End Function

@@ -2,20 +2,23 @@ Namespace Charting
 Partial Module ImportSettings
 
     ''' <summary>
-    ''' Which part of a variable's information a read or write takes: all of it, or one field.
+    ''' Which part of a variable's information a read or write takes: one field (its value is the
+    ''' field's 0-based row in the variable sheet, the rows the sheet's labels and change handler
+    ''' name: name, label, data type, format, value labels, value order, transformation, note,
+    ''' filter, advanced filter), or all of it.
     ''' </summary>
     Enum VariableField
-        All = 0
-        ColumnSpan
+        Column2 = 0
         ColumnHeader2
-        Column2
-        Row2
-        Header2
-        Footer
-        Label3
+        ColumnSpan
         Format2
+        Row2
+        Footer
+        Header2
+        Label3
         Filter2
         AdvancedFilter
+        All
         LabelSet
         Hidden
     End Enum

@@ -88,7 +88,12 @@ Module Tolerances
     Public CellFormatMode As Integer
     Public CurveColorGroupNumLevels As Integer
     Public GroupTypeCount As Integer
-    Public MaxColumns As Integer
+    ''' <summary>The number of variables: the same setting as ReportSettings.SortColumnIndex.</summary>
+    Public ReadOnly Property MaxColumns As Integer
+        Get
+            Return ReportSettings.SortColumnIndex
+        End Get
+    End Property
     ''' <summary>The same setting as ReportSettings.PageOrientation.</summary>
     Public Property PageOrientation As Integer
         Get
