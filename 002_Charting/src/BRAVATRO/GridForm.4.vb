@@ -140,8 +140,14 @@ Namespace BRAVATRO
                     ' This edits the transformation for the active index. The Transformations menu
                     ' entries below pass 0 and vary only the mode (0, 1 or 2).
                     EditTransform(Charting.ExportHelpers.GetActiveIndex(), 0)
-                Case Menu_Data_VariableInfo_Note.Name
+                Case Menu_Data_VariableInfo_Note.Name, Menu_Data_VariableInfo_Notes.Name
                     Charting.AppContext.ChartFormFactory.GetDataNoteMeta().EditVarInfoNote()
+                Case Menu_Data_VariableInfo_SummaryStats.Name
+                    ' The entry of the variable sheet's value-order row (5), whose label is this
+                    ' dialog's title: the value order of the active variable.
+                    Dim FrmValueOrder As New ValueOrderFrm
+                    Dim AskCue1 = FrmValueOrder.ShowDialog()
+                    FrmValueOrder.Dispose()
                 Case Menu_Data_VariableInfo_Filter.Name
                     FilterSubs(5)
 
@@ -156,6 +162,8 @@ Namespace BRAVATRO
                 Case Menu_Data_Transformations_NoEdit.Name : EditTransform(0, 2)
                 Case Menu_Data_Transformations_AutoRecalcToggle.Name : ToggleAutoRecalcTransState()
                 Case Menu_Data_Transformations_RecalcAll.Name : RunSpreadCommand(15)
+                Case Menu_Data_Transformations_Recalc.Name : RunSpreadCommand(14)
+                Case Menu_Data_Transformations_Recode.Name : EditTransform(0, 2)
 
                 Case Context_Data_Transformations_PreSet.Name
                     ' This is built with this grid passed in, unlike the plain value-label dialog

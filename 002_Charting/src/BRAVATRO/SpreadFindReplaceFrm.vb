@@ -26,7 +26,8 @@ Partial Public NotInheritable Class SpreadFindReplaceFrm
         Dim Str As String
         Dim Str2 As String
         With GridForm
-            TabControl1.SelectedIndex = .Preferences.FindTabIndex
+            ' The command that opened the window chose the tab: 0 Find, 1 Replace.
+            TabControl1.SelectedIndex = .Preferences.EditKind
             ComboBox_Find.SelectedIndex = .Preferences.FindSCol
 
             If Len(.Preferences.FindWhat) > 0 Then

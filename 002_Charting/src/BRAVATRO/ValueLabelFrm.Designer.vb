@@ -372,7 +372,7 @@ Partial Public NotInheritable Class ValueLabelFrm
         Me.InsertValuesButton.Name = "InsertValuesButton"
         Me.InsertValuesButton.Size = New System.Drawing.Size(213, 31)
         Me.InsertValuesButton.TabIndex = 1
-        Me.InsertValuesButton.Text = "&OK"
+        Me.InsertValuesButton.Text = "&Insert Values"
         Me.InsertValuesButton.UseVisualStyleBackColor = True
         '
         'SaveAsListButton
@@ -382,7 +382,7 @@ Partial Public NotInheritable Class ValueLabelFrm
         Me.SaveAsListButton.Name = "SaveAsListButton"
         Me.SaveAsListButton.Size = New System.Drawing.Size(171, 31)
         Me.SaveAsListButton.TabIndex = 2
-        Me.SaveAsListButton.Text = "Cancel"
+        Me.SaveAsListButton.Text = "Save as List ..."
         Me.SaveAsListButton.UseVisualStyleBackColor = True
         '
         'ImportListButton2
@@ -393,7 +393,7 @@ Partial Public NotInheritable Class ValueLabelFrm
         Me.ImportListButton2.Name = "ImportListButton2"
         Me.ImportListButton2.Size = New System.Drawing.Size(135, 31)
         Me.ImportListButton2.TabIndex = 3
-        Me.ImportListButton2.Text = "Help"
+        Me.ImportListButton2.Text = "Import ..."
         Me.ImportListButton2.UseVisualStyleBackColor = True
         '
         'HeadingUnderline3
@@ -468,7 +468,7 @@ Partial Public NotInheritable Class ValueLabelFrm
         Me.ImportListButton.Name = "ImportListButton"
         Me.ImportListButton.Size = New System.Drawing.Size(93, 30)
         Me.ImportListButton.TabIndex = 6
-        Me.ImportListButton.Text = "Filter ..."
+        Me.ImportListButton.Text = "Import ..."
         Me.ImportListButton.UseVisualStyleBackColor = True
         '
         'ListNamesBox
@@ -519,7 +519,7 @@ Partial Public NotInheritable Class ValueLabelFrm
         Me.RenameListButton.Name = "RenameListButton"
         Me.RenameListButton.Size = New System.Drawing.Size(193, 46)
         Me.RenameListButton.TabIndex = 8
-        Me.RenameListButton.Text = "Delete Label from List"
+        Me.RenameListButton.Text = "Rename ..."
         Me.RenameListButton.UseVisualStyleBackColor = True
         '
         'DuplicateListButton
@@ -529,7 +529,7 @@ Partial Public NotInheritable Class ValueLabelFrm
         Me.DuplicateListButton.Name = "DuplicateListButton"
         Me.DuplicateListButton.Size = New System.Drawing.Size(93, 30)
         Me.DuplicateListButton.TabIndex = 5
-        Me.DuplicateListButton.Text = "Clear"
+        Me.DuplicateListButton.Text = "Duplicate"
         Me.DuplicateListButton.UseVisualStyleBackColor = True
         '
         'FileTab
