@@ -81,4 +81,20 @@ Public Class DataDialogJobsTests
             Assert.Contains("Weight", picker.ItemValues(2))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ColumnsAddedAfterTheLastAreNamedAndJoinTheNameLists()
+        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
+        grid.ResetWorkbook()
+        grid.GrdFrmLoadedFlag = False
+        Dim count As Integer = ReportSettings.SortColumnIndex
+        Try
+            ' As Data > Add rows/columns adds two columns after the last one.
+            grid.AddSpreadColumns(count + 1, 2)
+            Assert.Equal(count + 2, UBound(ReportSettings.VarNames))
+            Assert.NotEqual("", ReportSettings.VarNames(count + 2))
+        Finally
+            grid.ResetWorkbook()
+        End Try
+    End Sub
 End Class
