@@ -103,7 +103,7 @@ Partial Public NotInheritable Class GridForm
     Private Sub OnMenuButtonClick(sender As Object, e As EventArgs)
         Cursor.Current = Cursors.WaitCursor
         Dim index As Integer
-        Select Case CType(sender, Button).Name
+        Select Case CType(sender, Control).Name
             Case Button_File_New.Name
                 Menu_File_New.PerformClick()
             Case Button_File_Open.Name
