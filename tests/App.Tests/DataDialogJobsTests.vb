@@ -72,14 +72,19 @@ Public Class DataDialogJobsTests
         Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
         grid.ResetWorkbook()
         grid.GrdFrmLoadedFlag = True
-        ' Typed into the name row of the variable sheet: the sheet's change handler checks each name.
-        grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 0, "Height")
-        grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 1, "Weight")
-        ' The picker as the transformation commands open it (VarSelFrm.PromptForVariable).
-        Using picker As New BRAVATRO.VarSelFrm("0", False, True, "", "", grid, True, ImportSettings.VariableField.Header2)
-            Assert.Contains("Height", picker.ItemValues(1))
-            Assert.Contains("Weight", picker.ItemValues(2))
-        End Using
+        Try
+            ' Typed into the name row of the variable sheet: the sheet's change handler checks each name.
+            grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 0, "Height")
+            grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 1, "Weight")
+            ' The picker as the transformation commands open it (VarSelFrm.PromptForVariable).
+            Using picker As New BRAVATRO.VarSelFrm("0", False, True, "", "", grid, True, ImportSettings.VariableField.Header2)
+                Assert.Contains("Height", picker.ItemValues(1))
+                Assert.Contains("Weight", picker.ItemValues(2))
+            End Using
+        Finally
+            grid.GrdFrmLoadedFlag = False
+            ReportSettings.DataEntryMode = 0
+        End Try
     End Sub
 
     <Fact>
