@@ -58,8 +58,9 @@ Partial Module ExportHelpers
             ReportSettings.ColumnNames(col) = name
             ReportSettings.UpperVarNames(col) = UCase(name)
             Tolerances.UpperColumnLabels(col) = UCase(name)
-            ReportSettings.ColumnLabels(col) = If(GetVariableLabel(col) <> "", GetVariableLabel(col), name)
-            If includeLabels Then ReportSettings.VariableLabels(col) = GetVariableLabel(col)
+            Dim label As String = GetVariableLabel(col)
+            ReportSettings.ColumnLabels(col) = If(label <> "", label, name)
+            If includeLabels Then ReportSettings.VariableLabels(col) = label
         Next col
     End Sub
 
