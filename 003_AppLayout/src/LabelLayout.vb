@@ -146,6 +146,7 @@ Partial Module LabelLayout
         Catch ex As Exception
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             MsgBox(ResourceStrings.Lookup(319674))
+            fileName = ""
 
         End Try
         ' This runs after the Try, so the session is closed whether loading succeeded or failed.

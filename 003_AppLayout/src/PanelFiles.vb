@@ -51,7 +51,7 @@ Module PanelFiles
     Public Sub ReadFile(ByVal panel As BRAVATRO.PanelFrm, ByVal path As String)
         Dim n As Integer = panel.NumFields, proc As Integer = panel.ProcIdNum, items() As SharedTypes.PanelObjType = PanelRecords(panel)
         LabelLayout.ReadPanelObjects(path, n, proc, items)
-        ' The reader clears the name of a file that is not there.
+        ' The reader clears the name of a file that is not there or that it refuses.
         If path = "" Then Exit Sub
         For k As Integer = 1 To panel.NumFields
             panel.Field(k) = items(k)

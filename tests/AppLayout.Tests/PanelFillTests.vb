@@ -55,6 +55,23 @@ Public Class PanelFillTests
         IO.File.Delete(path)
         Assert.Equal("3", panel.Textbox1(21).Text)
         Assert.Equal("3", CType(panel.Field(21), SharedTypes.PanelObjType).V(0))
+
+        ' A file that is not a panel file is refused (its message closed here): the panel keeps its
+        ' entries and the file does not join the recent list.
+        Dim other As String = IO.Path.GetTempFileName()
+        IO.File.WriteAllText(other, "not a panel file")
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               Dim box As Form = Application.OpenForms.OfType(Of Form)().FirstOrDefault(Function(f) f.Modal)
+                               If box IsNot Nothing Then box.Close()
+                           End Sub
+        t.Start()
+        PanelFiles.ReadFile(panel, other)
+        t.Dispose()
+        IO.File.Delete(other)
+        Assert.Equal("3", panel.Textbox1(21).Text)
+        Assert.Equal(path, panel.FileItems(1).ToolTipText)
+        Assert.False(panel.FileItems(2).Available)
         panel.Dispose()
     End Sub
     <Fact>
