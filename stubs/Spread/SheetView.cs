@@ -189,7 +189,7 @@ namespace FarPoint.Win.Spread
             int r2 = row < 0 ? this.rowCount : row + rowCount, c2 = column < 0 ? this.columnCount : column + columnCount;
             foreach (var kv in new List<KeyValuePair<(int r, int c), CellData>>(store.All()))
                 if (kv.Key.r >= r1 && kv.Key.r < r2 && kv.Key.c >= c1 && kv.Key.c < c2)
-                { if (dataOnly) { store.Version++; kv.Value.Value = null; kv.Value.Formula = null; } else store.Remove(kv.Key.r, kv.Key.c); }
+                { if (dataOnly) { kv.Value.Formula = null; Set(kv.Key.r, kv.Key.c, null); } else store.Remove(kv.Key.r, kv.Key.c); }
             owner?.Invalidate();
         }
         public void ClearRange(int row, int column, int rowCount, int columnCount) => ClearRange(row, column, rowCount, columnCount, false);

@@ -88,6 +88,27 @@ Public Class DataDialogJobsTests
     End Sub
 
     <Fact>
+    Public Sub ANameDialogRenameMadeUniqueShowsInTheVariableSheet()
+        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
+        grid.ResetWorkbook()
+        grid.GrdFrmLoadedFlag = True
+        Try
+            grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 1, "Weight")
+            ' Data > VariableInfo > Name on column C, named as B is.
+            grid.DataSheet.SetActiveCell(0, 2)
+            Using dialog As New BRAVATRO.NameLabelFrm(0, True)
+                dialog.ValueTextBox.Text = "Weight"
+                Press(dialog, "OnOKClick", Nothing, EventArgs.Empty)
+            End Using
+            Assert.Equal("Weight_2", ReportSettings.VarNames(3))
+            Assert.Equal("Weight_2", CStr(grid.VarInfoSheetVertical.GetValue(2, ImportSettings.VariableField.Column2)))
+        Finally
+            grid.GrdFrmLoadedFlag = False
+            ReportSettings.DataEntryMode = 0
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ColumnsAddedAfterTheLastAreNamedAndJoinTheNameLists()
         Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
         grid.ResetWorkbook()

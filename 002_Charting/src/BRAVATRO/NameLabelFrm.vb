@@ -28,7 +28,8 @@ Friend Class NameLabelFrm
 
     Private Sub OnOKClick(ByVal sender As Object, ByVal e As EventArgs) Handles OKButton.Click
         If _isName Then
-            Charting.ExportHelpers.SetVariableName(_varNo, True, False, ValueTextBox.Text, True)
+            ' The checked name is written once, with the sheet's change handler on, which shows it in the variable sheet.
+            Charting.ExportHelpers.SetVariableName(_varNo, True, False, ValueTextBox.Text, False)
             Charting.ExportHelpers.SaveVariableInfo(False)
         Else
             Charting.ExportHelpers.ApplyCellChange(ValueTextBox.Text, Charting.ImportSettings.VariableField.ColumnHeader2, _varNo)

@@ -53,6 +53,7 @@ Partial Class ValueOrderFrm
         'Btn_OK
         '
         Me.Btn_OK.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.Btn_OK.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Btn_OK.Location = New System.Drawing.Point(273, 5)
         Me.Btn_OK.Margin = New System.Windows.Forms.Padding(5)
         Me.Btn_OK.Name = "Btn_OK"
