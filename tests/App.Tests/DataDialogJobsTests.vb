@@ -52,6 +52,55 @@ Public Class DataDialogJobsTests
     End Sub
 
     <Fact>
+    Public Sub StackingByNamesTakesTheNamedColumns()
+        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
+        grid.ResetWorkbook()
+        grid.GrdFrmLoadedFlag = True
+        Try
+            grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 0, "Height")
+            grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 1, "Weight")
+        Finally
+            grid.GrdFrmLoadedFlag = False
+            ReportSettings.DataEntryMode = 0
+        End Try
+        ExportHelpers.SetCellValueSafe(grid.DataSheet, 1, 1, 1.0) : ExportHelpers.SetCellValueSafe(grid.DataSheet, 1, 2, 2.0)
+        Dim dialog As BRAVATRO.SpreadStackDataFrm = AppContext.ChartFormFactory.GetSpreadStackForm()
+        dialog.RB_StackCol.Checked = True
+        dialog.TextBox_StackColumns.Text = "Height Weight"
+        dialog.TextBox_LabelColumns.Text = ""
+        dialog.CheckBox_StoreColNamesAsLabels.Checked = False
+        dialog.TextBox_FirstResultVar.Text = "9"
+        dialog.ComboBox_LabelOrderType.SelectedIndex = 1
+        dialog.SpinBox_NumReplicates.Value = 1
+        Press(dialog, "Btn_Apply_Click")
+        Assert.Equal(New Object() {1.0, 2.0}, Enumerable.Range(1, 2).Select(Function(r) ExportHelpers.GetCellValue(grid.DataSheet, r, 9)).ToArray())
+        grid.ResetWorkbook()
+    End Sub
+
+    <Fact>
+    Public Sub TheFormulaEditorOpensWithItsFunctionCategories()
+        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
+        grid.ResetWorkbook()
+        Dim categories As Integer = -1
+        Dim t As New Windows.Forms.Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               Dim editor = Windows.Forms.Application.OpenForms.OfType(Of BRAVATRO.TransformEditFrm)().FirstOrDefault(Function(f) f.Visible)
+                               If editor Is Nothing Then Return
+                               t.Stop()
+                               categories = editor.FunctionCatBox.Items.Count
+                               editor.DialogResult = Windows.Forms.DialogResult.Cancel
+                           End Sub
+        t.Start()
+        Try
+            ' Data > VariableInfo > Transformation on the first column.
+            grid.EditTransform(1, 0)
+        Finally
+            t.Dispose()
+        End Try
+        Assert.Equal(9, categories)
+    End Sub
+
+    <Fact>
     Public Sub ValueLabelsTypedOnTheDialogGridGoToTheActiveColumn()
         Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
         ReportSettings.SessionFolder = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())).FullName & IO.Path.DirectorySeparatorChar

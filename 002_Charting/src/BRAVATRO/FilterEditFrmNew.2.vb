@@ -189,7 +189,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
                 ' Cancelling the variable prompt leaves the filter and the list unchanged.
                 Select Case VarSelFrm.PromptForFilteredVariable(Index, _currentFilter, Me)
                     Case System.Windows.Forms.DialogResult.OK
-                        ConditionChecker.AddCondition(_currentFilter, ConditionKind.Compare, ReportSettings.ContinuousVarNames(Index))
+                        ConditionChecker.AddCondition(_currentFilter, ConditionKind.Compare, ReportSettings.VarNames(Index))
                     Case Else
                         Exit Sub
                 End Select
@@ -197,7 +197,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
                 Dim Index As Integer
                 Select Case VarSelFrm.PromptForFilteredVariable(Index, _currentFilter, Me)
                     Case System.Windows.Forms.DialogResult.OK
-                        ConditionChecker.AddCondition(_currentFilter, ConditionKind.Range, ReportSettings.ContinuousVarNames(Index))
+                        ConditionChecker.AddCondition(_currentFilter, ConditionKind.Range, ReportSettings.VarNames(Index))
                     Case Else
                         Exit Sub
                 End Select

@@ -512,8 +512,8 @@ Partial Public Class TransformEditFrm
             ' For these keys, placeholder characters become the current separator and default
             ' code, so templates match how the formula is parsed.
             Case StringTable2.GetText(312988), StringTable2.GetText(313106)
-                buf = Replace(buf, StringTable2.GetText(76844), ValueModule.Separator)
-                buf = Replace(buf, StringTable2.GetText(37146), ValueModule.DefaultCode)
+                buf = buf.Replace(StringTable2.GetText(76844), ValueModule.Separator)
+                buf = buf.Replace(StringTable2.GetText(37146), ValueModule.DefaultCode)
         End Select
 
         Return buf
@@ -549,8 +549,8 @@ Partial Public Class TransformEditFrm
         Notes.Text = Notes.Text & StringTable2.GetText(313184)
 
         Info = ReadFunctionInfo(FunctionName, StringTable2.GetText(175859))
-        ' The count key must hold a number; CInt on an empty value throws.
-        N = CInt(Info)
+        ' The count key holds a number; a missing key ("") counts as no arguments.
+        N = CInt(Val(Info))
         ' At most four arguments are described, whatever the count.
         For M = 1 To 4
             If N < M Then Exit For

@@ -170,7 +170,7 @@ Public NotInheritable Class TransformIfThenFrm
             If temp_result <> DialogResult.OK Then
                 Exit Sub
             End If
-            Temp_ResultVarName = ReportSettings.Variable_Names(ResultVariableIndex)
+            Temp_ResultVarName = ReportSettings.VarNames(ResultVariableIndex)
 
             If UCase(Temp_ResultVarName) = UCase(Selected_Variable_Transformed) Then
                 Btn_OK.Enabled = False
@@ -267,7 +267,7 @@ Public NotInheritable Class TransformIfThenFrm
         ' The picker is shown again while the chosen variable is the one being recoded. Cancelling
         ' leaves that name in TB_ResultVar, and TB_ResultVar_LostFocus then keeps OK disabled.
         While result_var = DialogResult.OK
-            TB_ResultVar.Text = ReportSettings.Variable_Names(ResultVariableIndex)
+            TB_ResultVar.Text = ReportSettings.VarNames(ResultVariableIndex)
             If UCase(Trim(TB_ResultVar.Text)) = UCase(Selected_Variable_Transformed) Then
                 Dim Msg = MsgBox("Recode variable is the same as the result variable, " & vbCrLf & _
                             "   double click the result variable text box to give a different name.", _

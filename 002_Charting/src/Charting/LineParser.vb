@@ -73,15 +73,15 @@ Partial Public Module LineParser
 
     ''' <summary>
     ''' The 0-based position of text among the first index names (compared in upper case), given
-    ''' back in index; -1 when none matches.
+    ''' back in index; -1 when none matches. The name lists are 1-based: names(1) is the first.
     ''' </summary>
     Public Sub LookupName(ByVal names() As String, ByRef index As Integer, ByVal text As String)
         Dim count As Integer = index
         index = -1
         If names Is Nothing Then Exit Sub
-        For i As Integer = 0 To Math.Min(count, names.Length) - 1
+        For i As Integer = 1 To Math.Min(count, names.Length - 1)
             If UCase(names(i)) = text Then
-                index = i
+                index = i - 1
                 Exit Sub
             End If
         Next

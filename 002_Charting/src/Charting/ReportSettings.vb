@@ -357,8 +357,9 @@ Module ReportSettings
     Public MaxRows As Integer
     Public MaxSymbolIndex As Integer
     Public MaxSymbols As Integer
-    ' The program's messages (slots up to 591 are read); their texts are not in the files, so they stay empty.
-    Public Messages(591) As String
+    ' The program's messages (slots up to 591 are read), filled at start; their texts are not in the files, so
+    ' each slot holds the token that the string lookups give for its index.
+    Public Messages() As String = System.Linq.Enumerable.Range(0, 592).Select(Function(i) StringTable2.GetText(i)).ToArray()
     Public MetaSeparator As String = ChrW(&HE017)
     Public MissingValue As Double
     Public Mode As Integer
