@@ -164,20 +164,8 @@ Public Class FitCorrEntryTests
         ' = 14.45 = B1 Sxy. The predicted values, stored in column 63 (box 83), are 1 + 1.7 x:
         ' 2.7 at x = 1 and 7.8 at x = 4.
         Dim fw As New FitReportWriter()
-        Dim records = Cells(170, 0)
-        records(1).Values(0) = "61" : records(3).Values(0) = "60"
-        records(2).Values(0) = 5
-        records(45).Values(0) = 2 : records(42).Values(0) = 1
-        records(46).Values(0) = 0.01 : records(47).Values(0) = 10 : records(48).Values(0) = 0.1
-        records(50).Values(0) = 20 : records(54).Values(0) = 95
-        ' The analysis of variance, residual, normality and correlation reports.
-        records(61).Values(0) = 1 : records(58).Values(0) = 1 : records(64).Values(0) = 1 : records(57).Values(0) = 1
-        records(66).Values(0) = "" : records(67).Values(0) = "" : records(71).Values(0) = ""
-        records(104).Values(0) = "0.0000"
+        Dim records = LineFitRecords()
         records(83).Values(0) = "63"
-        For i As Integer = 84 To 86
-            records(i).Values(0) = ""
-        Next
         Dim sheet = AppContext.ChartFormFactory.GetMainForm().DataSheet
         Dim first, last As Object
         Dim text = WithSheet({New Object() {1, 2, 3, 4}, New Object() {3, 4, 6, 8}, New Object() {"", "", "", ""}},
@@ -199,21 +187,69 @@ Public Class FitCorrEntryTests
         ' row has 4 - 3 = 1 df and SS 0, and the uncorrected regression row (3 df) takes the whole
         ' SS 1 + 9/4 + 25/9 + 49/16 = 9.0903, mean square 3.0301.
         Dim fw As New FitReportWriter2()
+        Dim records = LineFitRecords()
+        records(11).Values(0) = 1
+        Dim text = WithSheet({New Object() {0, 1, 2, 3}, New Object() {1, 1.5, 5 / 3, 1.75}}, Sub(panel) fw.Run(356, records, panel))
+        Assert.Contains(vbTab & "3" & vbTab & "9.0903" & vbTab & "3.0301", text)
+        Assert.Contains(vbTab & "1" & vbTab & "0.0000" & vbTab & "0.0000", text)
+    End Sub
+
+    ' The records of a fit of y (column 61) on x (column 60), raw (transform 6), with model class 2 and
+    ' the one term X (box 42); Marquardt's lambda 0.01 (box 46), its steps 10 and 0.1, 20 iterations,
+    ' 95 percent limits; the analysis of variance, residual, normality and correlation reports.
+    Private Shared Function LineFitRecords() As PlotData.VariableInfo()
         Dim records = Cells(170, 0)
         records(1).Values(0) = "61" : records(3).Values(0) = "60"
         records(2).Values(0) = 5
-        records(45).Values(0) = 2 : records(42).Values(0) = 1 : records(11).Values(0) = 1
+        records(45).Values(0) = 2 : records(42).Values(0) = 1
         records(46).Values(0) = 0.01 : records(47).Values(0) = 10 : records(48).Values(0) = 0.1
         records(50).Values(0) = 20 : records(54).Values(0) = 95
-        ' The analysis of variance, residual, normality and correlation reports.
         records(61).Values(0) = 1 : records(58).Values(0) = 1 : records(64).Values(0) = 1 : records(57).Values(0) = 1
         records(66).Values(0) = "" : records(67).Values(0) = "" : records(71).Values(0) = ""
         records(104).Values(0) = "0.0000"
         For i As Integer = 83 To 86
             records(i).Values(0) = ""
         Next
-        Dim text = WithSheet({New Object() {0, 1, 2, 3}, New Object() {1, 1.5, 5 / 3, 1.75}}, Sub(panel) fw.Run(356, records, panel))
-        Assert.Contains(vbTab & "3" & vbTab & "9.0903" & vbTab & "3.0301", text)
-        Assert.Contains(vbTab & "1" & vbTab & "0.0000" & vbTab & "0.0000", text)
+        Return records
+    End Function
+
+    <Fact>
+    Public Sub CurveFitsOfOneObservationShowTheirMessage()
+        ' One row is too few to fit (message 824025): each fit stops with the message in the panel's notes.
+        Dim notes(1) As String
+        WithSheet({New Object() {1}, New Object() {3}}, Sub(panel)
+                                                           Call New FitReportWriter().Run(394, LineFitRecords(), panel)
+                                                           notes(0) = panel.RichTextBox_Notes.Text
+                                                           Call New FitReportWriter2().Run(356, LineFitRecords(), panel)
+                                                           notes(1) = panel.RichTextBox_Notes.Text
+                                                       End Sub)
+        Assert.Equal(StringTable2.GetText(824025), notes(0))
+        Assert.Equal(notes(0) & vbCrLf & notes(0), notes(1))
+    End Sub
+
+    <Fact>
+    Public Sub CurveFitDrawsTheRawResidualsAskedFor()
+        ' The straight line of CurveFitOfAStraightLine, and a fifth row without y (missing: left out of
+        ' the fit and the plot), with its raw residual plot on (box 87): the plot (settings in record
+        ' 128, blank: the defaults; edit switch 129 on, so its dialog is handed the chart's data) shows
+        ' y - (1 + 1.7 x) against x.
+        ChartMetafileTests.LoadChartDefaults()
+        Dim records = LineFitRecords()
+        records(87).Values(0) = 1 : records(128).Values(0) = "" : records(129).Values(0) = 1
+        Dim drawn As ChartStructures.ScatterPlotInType = Nothing
+        Using t As New System.Windows.Forms.Timer With {.Interval = 50}
+            AddHandler t.Tick, Sub()
+                                   Dim frm = System.Windows.Forms.Application.OpenForms.OfType(Of BRAVATRO.ScatterPlotFrm1)().FirstOrDefault()
+                                   If frm Is Nothing OrElse Not frm.Visible Then Return
+                                   t.Stop() : drawn = frm.Frm : frm.Close()
+                               End Sub
+            t.Start()
+            WithSheet({New Object() {1, 2, 3, 4, 5}, New Object() {3, 4, 6, 8, ""}}, Sub(panel) Call New FitReportWriter().Run(394, records, panel))
+        End Using
+        Assert.Equal(4, drawn.SPL.NumRows)
+        Dim residuals() As Double = {0.3, -0.4, -0.1, 0.2}
+        For i As Integer = 1 To 4
+            Assert.Equal(CDbl(i), drawn.XYData(i).X) : Assert.Equal(residuals(i - 1), drawn.XYData(i).Y, 9)
+        Next
     End Sub
 End Class

@@ -55,8 +55,8 @@ Partial Friend NotInheritable Class FitReportWriter
         count = 0
 
         For row As Integer = 1 To fit.FPT.NumObs
-            If fit.XRaw(row) <> -1.7000000000000001E+308 Then
-                If fit.ResidRaw(row) <> -1.7000000000000001E+308 Then
+            If fit.XRaw(row) <> -1.7E+308 Then
+                If fit.ResidRaw(row) <> -1.7E+308 Then
                     count = count + 1
                     points(count).X = fit.XRaw(row)
                     ' ResidRaw is the back-transformed prediction minus the observation, so
@@ -119,20 +119,20 @@ Partial Friend NotInheritable Class FitReportWriter
         Dim predicted, residual, standardError, xValue As Double
 
         For row = 1 To fit.FPT.NumObs
-            If fit.XRaw(row) <> -1.7000000000000001E+308 Then
-                If fit.ResidRaw(row) <> -1.7000000000000001E+308 Then
+            If fit.XRaw(row) <> -1.7E+308 Then
+                If fit.ResidRaw(row) <> -1.7E+308 Then
                     'Ok to draw
                     '---------------------------------------
                     'Calculate studentized residuals for plots
                     ComputeTransformedFit(fit.XRaw(row), 50, fit, xValue, predicted, standardError)
                     ' Both values start as the missing marker. If YTran or predicted is missing,
                     ' or standardError is not positive, studentized stays missing.
-                    residual = -1.7000000000000001E+308
-                    Dim studentized As Double = -1.7000000000000001E+308
-                    If fit.YTran(row) <> -1.7000000000000001E+308 And predicted <> -1.7000000000000001E+308 Then
+                    residual = -1.7E+308
+                    Dim studentized As Double = -1.7E+308
+                    If fit.YTran(row) <> -1.7E+308 And predicted <> -1.7E+308 Then
                         residual = fit.YTran(row) - predicted
 
-                        If residual <> -1.7000000000000001E+308 And standardError > 0.0# Then
+                        If residual <> -1.7E+308 And standardError > 0.0# Then
                             studentized = residual / standardError
                         End If
                     End If
@@ -195,8 +195,8 @@ Partial Friend NotInheritable Class FitReportWriter
         count = 0
 
         For row As Integer = 1 To fit.FPT.NumObs
-            If fit.XRaw(row) <> -1.7000000000000001E+308 Then
-                If fit.ResidRaw(row) <> -1.7000000000000001E+308 Then
+            If fit.XRaw(row) <> -1.7E+308 Then
+                If fit.ResidRaw(row) <> -1.7E+308 Then
                     'Ok to draw
                     '---------------------------------------
                     count = count + 1
@@ -235,18 +235,18 @@ Partial Friend NotInheritable Class FitReportWriter
         count = 0
 
         For row = 1 To fit.FPT.NumObs
-            If fit.XRaw(row) <> -1.7000000000000001E+308 Then
-                If fit.ResidRaw(row) <> -1.7000000000000001E+308 Then
+            If fit.XRaw(row) <> -1.7E+308 Then
+                If fit.ResidRaw(row) <> -1.7E+308 Then
                     'Ok to draw
                     '---------------------------------------
                     'Calculate studentized residuals for plots
                     ComputeTransformedFit(fit.XRaw(row), 50, fit, xValue, predicted, standardError)
-                    residual = -1.7000000000000001E+308
-                    Dim studentized As Double = -1.7000000000000001E+308
-                    If (fit.YTran(row) <> -1.7000000000000001E+308 And predicted <> -1.7000000000000001E+308) Then
+                    residual = -1.7E+308
+                    Dim studentized As Double = -1.7E+308
+                    If (fit.YTran(row) <> -1.7E+308 And predicted <> -1.7E+308) Then
                         residual = fit.YTran(row) - predicted
 
-                        If residual <> -1.7000000000000001E+308 And standardError > 0.0# Then
+                        If residual <> -1.7E+308 And standardError > 0.0# Then
                             studentized = residual / standardError
                             ' Only rows with a computed studentized residual enter scores, so
                             ' count can be smaller than the number of drawable rows.
@@ -309,14 +309,14 @@ Partial Friend NotInheritable Class FitReportWriter
         ReDim target.YRaw(target.FPT.NumObs)
         ' Each minimum starts at the largest value and each maximum at its negative, so the first
         ' valid row replaces both.
-        target.FPT.YRawMin = 1.7000000000000001E+308
-        target.FPT.YRawMax = -1.7000000000000001E+308
-        target.FPT.XRawMin = 1.7000000000000001E+308
-        target.FPT.XRawMax = -1.7000000000000001E+308
-        target.FPT.YTranMin = 1.7000000000000001E+308
-        target.FPT.YTranMax = -1.7000000000000001E+308
-        target.FPT.XTranMin = 1.7000000000000001E+308
-        target.FPT.XTranMax = -1.7000000000000001E+308
+        target.FPT.YRawMin = 1.7E+308
+        target.FPT.YRawMax = -1.7E+308
+        target.FPT.XRawMin = 1.7E+308
+        target.FPT.XRawMax = -1.7E+308
+        target.FPT.YTranMin = 1.7E+308
+        target.FPT.YTranMax = -1.7E+308
+        target.FPT.XTranMin = 1.7E+308
+        target.FPT.XTranMax = -1.7E+308
         count = 0
         target.FPT.NumObs = source.FPT.NumObs
         For row = 1 To target.FPT.NumObs
@@ -324,7 +324,7 @@ Partial Friend NotInheritable Class FitReportWriter
             If ConditionChecker.TryAdvance(row) Then
                 target.XRaw(row) = source.XRaw(row)
                 target.XTran(row) = source.XTran(row)
-                If target.XTran(row) <> -1.7000000000000001E+308 Then
+                If target.XTran(row) <> -1.7E+308 Then
                     If target.FPT.MaxPower > 1 Then
                         Dim power As Double
                         ' power starts at x and gains one factor per step. For example, x = 2 and
@@ -338,9 +338,9 @@ Partial Friend NotInheritable Class FitReportWriter
                         Next
                     End If
                 End If
-                If source.ResidTran(row) = -1.7000000000000001E+308 Then
-                    target.YRaw(row) = -1.7000000000000001E+308 'No missing value function for double numbers yet
-                    target.YTran(row) = -1.7000000000000001E+308
+                If source.ResidTran(row) = -1.7E+308 Then
+                    target.YRaw(row) = -1.7E+308 'No missing value function for double numbers yet
+                    target.YTran(row) = -1.7E+308
                 Else
                     ' Raw and transformed Y are the same value. For example, a residual of -0.4
                     ' with ScaleFactor 2.5 gives 1.0.
@@ -348,8 +348,8 @@ Partial Friend NotInheritable Class FitReportWriter
                     target.YTran(row) = Math.Abs(source.ResidTran(row)) * source.ScaleFactor
                 End If
                 ' Ranges and count use only rows where both Y and X are present.
-                If target.YTran(row) <> -1.7000000000000001E+308 Then
-                    If target.XTran(row) <> -1.7000000000000001E+308 Then
+                If target.YTran(row) <> -1.7E+308 Then
+                    If target.XTran(row) <> -1.7E+308 Then
                         count = count + 1
                         If target.YRaw(row) < target.FPT.YRawMin Then
                             target.FPT.YRawMin = target.YRaw(row)
@@ -378,10 +378,10 @@ Partial Friend NotInheritable Class FitReportWriter
                     End If
                 End If
             Else
-                target.YRaw(row) = -1.7000000000000001E+308
-                target.YTran(row) = -1.7000000000000001E+308
-                target.XRaw(row) = -1.7000000000000001E+308
-                target.XTran(row) = -1.7000000000000001E+308
+                target.YRaw(row) = -1.7E+308
+                target.YTran(row) = -1.7E+308
+                target.XRaw(row) = -1.7E+308
+                target.XTran(row) = -1.7E+308
             End If
         Next
         AppHelpers.Tick()
@@ -407,37 +407,37 @@ Partial Friend NotInheritable Class FitReportWriter
         missing = 0
         ' A missing X makes every output for fit.Row missing, including the observed YRaw. It
         ' returns before PredVal is touched.
-        If fit.XTran(fit.Row) = -1.7000000000000001E+308 Then missing = 1
+        If fit.XTran(fit.Row) = -1.7E+308 Then missing = 1
         If missing = 1 Then
-            fit.YYHat = -1.7000000000000001E+308
-            fit.ResidVal = -1.7000000000000001E+308
-            fit.ResidTran(fit.Row) = -1.7000000000000001E+308
-            fit.ResidRaw(fit.Row) = -1.7000000000000001E+308
-            fit.YRaw(fit.Row) = -1.7000000000000001E+308
+            fit.YYHat = -1.7E+308
+            fit.ResidVal = -1.7E+308
+            fit.ResidTran(fit.Row) = -1.7E+308
+            fit.ResidRaw(fit.Row) = -1.7E+308
+            fit.YRaw(fit.Row) = -1.7E+308
             Return
         End If
 
         'Normal computation
         ComputeFittedValue(fit)
-        rawValue = -1.7000000000000001E+308
-        If fit.YTran(fit.Row) = -1.7000000000000001E+308 Or fit.YYHat = -1.7000000000000001E+308 Then
-            fit.ResidVal = -1.7000000000000001E+308
-            fit.ResidRaw(fit.Row) = -1.7000000000000001E+308
-            fit.ResidTran(fit.Row) = -1.7000000000000001E+308
+        rawValue = -1.7E+308
+        If fit.YTran(fit.Row) = -1.7E+308 Or fit.YYHat = -1.7E+308 Then
+            fit.ResidVal = -1.7E+308
+            fit.ResidRaw(fit.Row) = -1.7E+308
+            fit.ResidTran(fit.Row) = -1.7E+308
         Else
             fit.ResidVal = fit.YTran(fit.Row) - fit.YYHat
             fit.ResidTran(fit.Row) = fit.ResidVal
             ' The back-transformed prediction is stored first and then reduced by the
             ' back-transformed observation. If either inverse fails, the raw residual is missing.
             rawValue = CurveFitMath.InverseTransform(fit.FPT.YTransNo, fit.YYHat)
-            fit.ResidRaw(fit.Row) = -1.7000000000000001E+308
-            If rawValue <> -1.7000000000000001E+308 Then
+            fit.ResidRaw(fit.Row) = -1.7E+308
+            If rawValue <> -1.7E+308 Then
                 fit.ResidRaw(fit.Row) = rawValue
                 rawValue = CurveFitMath.InverseTransform(fit.FPT.YTransNo, fit.YTran(fit.Row))
-                If rawValue <> -1.7000000000000001E+308 Then
+                If rawValue <> -1.7E+308 Then
                     fit.ResidRaw(fit.Row) = fit.ResidRaw(fit.Row) - rawValue
                 Else
-                    fit.ResidRaw(fit.Row) = -1.7000000000000001E+308
+                    fit.ResidRaw(fit.Row) = -1.7E+308
                 End If
             End If
         End If
@@ -470,7 +470,7 @@ Partial Friend NotInheritable Class FitReportWriter
             basis = BootstrapModule.ComputeBasis(fit.FPT.Inn(term), fit.XTran(fit.Row), fit.FPT.Add(term), fit.FPT.Mult(term))
             ' One missing basis makes the whole prediction missing. The loop still runs to the
             ' end.
-            If basis = -1.7000000000000001E+308 Then
+            If basis = -1.7E+308 Then
                 missing = 1
             Else
                 ' Terms up to InnNumerLimit feed the numerator, and later terms feed the
@@ -484,13 +484,13 @@ Partial Friend NotInheritable Class FitReportWriter
         Next
 
         If missing = 1 Then
-            fit.YYHat = -1.7000000000000001E+308
+            fit.YYHat = -1.7E+308
         Else
             ' A zero denominator yields the missing marker instead of a division.
             If Math.Abs(denominator) > 0.0# Then
                 fit.YYHat = numerator / denominator
             Else
-                fit.YYHat = -1.7000000000000001E+308
+                fit.YYHat = -1.7E+308
             End If
         End If
     End Sub

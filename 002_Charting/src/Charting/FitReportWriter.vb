@@ -240,14 +240,14 @@ NotInheritable Partial Friend Class FitReportWriter
         ' read below use them, and a custom model (class 0) relies on the slots sized here.
         InitializeFitArrays(fit)
         LoadSettings(fit)
-        ' A setting that failed its range check ends the run with its message in FormError.
-        If fit.FormError <> "" Then Exit Sub
+        ' A setting that failed its range check ends the run with its message (FormError) in the notes.
+        If fit.FormError <> "" Then RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, fit.FormError) : Exit Sub
         LoadFitTransforms(fit)
-        If fit.FormError <> "" Then Exit Sub
+        If fit.FormError <> "" Then RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, fit.FormError) : Exit Sub
         BuildModelStrings(fit)
         ' The linear sweep gives the starting estimates that the bounds and the search refine.
         RunSweep(fit)
-        If fit.FormError <> "" Then Exit Sub
+        If fit.FormError <> "" Then RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, fit.FormError) : Exit Sub
         BuildModelString(fit)
         ApplyBounds(fit)
         RunMarquardtIterations(fit)
@@ -268,6 +268,14 @@ NotInheritable Partial Friend Class FitReportWriter
             WriteNormalityTest(fit, residualFit)
             WriteResidualReport(fit, residualFit)
         End If
+        ' The residual plots whose switches are on (records 87, 88 and 90, 91), each from its settings
+        ' record and the edit switch after it. The function plots (PrepareRawPlot, PrepareTransformedPlot:
+        ' records 59, 60) stay uncalled: their limits read the fit of the residuals' spread (FPTs),
+        ' which no step makes.
+        PlotRawResiduals(0, 128, 129, fit, fit.FPT.LabTranY)
+        PlotStandardizedResiduals(76, 77, fit)
+        PlotTransformedResiduals(72, 73, fit)
+        PlotNormalScores(94, 95, fit)
     End Sub
 End Class
 End Namespace

@@ -256,15 +256,15 @@ Partial Friend NotInheritable Class FitReportWriter2
       ' below use them, and a custom model (class 0) relies on the slots sized here.
       InitializeFitArrays(fit)
       LoadFitSettings(fit)
-      ' A setting that failed its check ends the run with its message in FormError.
-      If fit.FormError <> "" Then Exit Sub
+      ' A setting that failed its check ends the run with its message (FormError) in the notes.
+      If fit.FormError <> "" Then RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, fit.FormError) : Exit Sub
       ' The data are read for the variables and rows the settings name.
       ReadInputs(fit)
-      If fit.FormError <> "" Then Exit Sub
+      If fit.FormError <> "" Then RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, fit.FormError) : Exit Sub
       BuildModelStrings(fit)
       ' The linear regression gives the starting estimates that the bounds and the search refine.
       ComputeRegression(fit)
-      If fit.FormError <> "" Then Exit Sub
+      If fit.FormError <> "" Then RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, fit.FormError) : Exit Sub
       BuildModelString(fit)
       ApplyParameterBounds(fit)
       RunMarquardtFit(fit)
@@ -275,6 +275,14 @@ Partial Friend NotInheritable Class FitReportWriter2
       StoreResults(fit)
       WriteAnovaTable(fit)
       WriteCorrelationTable(fit)
+      ' The residual plots whose switches are on (records 87, 88 and 90, 91), each from its settings
+      ' record and the edit switch after it. The function plots (SetRawPlotLabels, SetTransPlotLabels:
+      ' records 59, 60) stay uncalled: their limits read the fit of the residuals' spread (FPTs),
+      ' which no step makes.
+      ShowResidualPlotRaw(0, 128, 129, fit, fit.FPT.LabTranY)
+      ShowResidualPlotScaled(76, 77, fit)
+      ShowResidualPlotTransformed(72, 73, fit)
+      ShowNormalProbabilityPlot(94, 95, fit)
   End Sub
 End Class
 End Namespace
