@@ -215,7 +215,7 @@ namespace FarPoint.Win.Spread
         internal static void CopyBlock(SheetView s, CellRange r)
         {
             var sb = new System.Text.StringBuilder();
-            for (int i = 0; i < r.RowCount; i++) { for (int j = 0; j < r.ColumnCount; j++) { if (j > 0) sb.Append('\t'); sb.Append(s.GetText(r.Row + i, r.Column + j)); } sb.Append("\r\n"); }
+            for (int i = 0; i < r.RowCount; i++) { for (int j = 0; j < r.ColumnCount; j++) { if (j > 0) sb.Append('\t'); sb.Append(SheetView.FormatText(s.GetValue(r.Row + i, r.Column + j))); } sb.Append("\r\n"); }
             try { if (sb.Length > 0) Clipboard.SetText(sb.ToString()); } catch (Exception) { }
         }
         internal void ClipboardCut() { ClipboardCopy(); var s = ActiveSheet; if (s == null) return; var r = SelectedBlock(s); s.ClearRange(r.Row, r.Column, r.RowCount, r.ColumnCount, true); }
@@ -349,22 +349,24 @@ namespace FarPoint.Win.Spread
             var h = HitTest(e.X, e.Y);
             if (h.Type == HitTestType.ColumnHeader && h.HeaderInfo.InColumnResize && e.Button == MouseButtons.Left) { resizing = h.HeaderInfo.ResizingColumn; resizeFrom = e.X; resizeWidth = s.GetColumnWidth(resizing); return; }
             if (h.Type == HitTestType.Viewport) MoveTo(h.ViewportInfo.Row, h.ViewportInfo.Column, (ModifierKeys & Keys.Shift) != 0);
+            dragging = e.Button == MouseButtons.Left && e.Clicks == 1 && h.Type != HitTestType.Corner;
             if (h.Type == HitTestType.Viewport && e.Button == MouseButtons.Left && (ModifierKeys & Keys.Shift) == 0) ClickCellType(s, h.ViewportInfo.Row, h.ViewportInfo.Column);
             else if (h.Type == HitTestType.ColumnHeader && h.HeaderInfo.Column >= 0) { s.SetActiveCell(0, h.HeaderInfo.Column); s.AddSelection(-1, h.HeaderInfo.Column, -1, 1); OnSelectionChanged(s); }
             else if (h.Type == HitTestType.RowHeader && h.HeaderInfo.Row >= 0) { s.SetActiveCell(h.HeaderInfo.Row, 0); s.AddSelection(h.HeaderInfo.Row, -1, 1, -1); OnSelectionChanged(s); }
             if (e.Clicks > 1 && h.Type == HitTestType.Viewport) StartEdit(null);
         }
-        // ---- column resizing by dragging a header edge
-        int resizing = -1, resizeFrom; float resizeWidth;
+        // ---- column resizing by dragging a header edge; a drag elsewhere extends the selection to the cell under the mouse
+        int resizing = -1, resizeFrom; float resizeWidth; bool dragging;
         protected override void OnMouseMove(MouseEventArgs e)
         {
             base.OnMouseMove(e); var s = ActiveSheet; if (s == null) return;
             if (resizing >= 0) { s.SetColumnWidth(resizing, Math.Max(4f, resizeWidth + (e.X - resizeFrom) / zoom)); return; }
             var h = HitTest(e.X, e.Y); Cursor = h.Type == HitTestType.ColumnHeader && h.HeaderInfo.InColumnResize ? Cursors.VSplit : GetCursor(CursorType.Normal);
+            if (dragging && e.Button == MouseButtons.Left) { if (h.ViewportInfo != null) MoveTo(h.ViewportInfo.Row, h.ViewportInfo.Column, true); else if (h.HeaderInfo != null) MoveTo(Math.Max(0, h.HeaderInfo.Row), Math.Max(0, h.HeaderInfo.Column), true); }
         }
         protected override void OnMouseUp(MouseEventArgs e)
         {
-            base.OnMouseUp(e); var s = ActiveSheet; if (resizing < 0 || s == null) return;
+            base.OnMouseUp(e); dragging = false; var s = ActiveSheet; if (resizing < 0 || s == null) return;
             int col = resizing; resizing = -1; float width = s.GetColumnWidth(col);
             var list = new List<ColumnWidthChangeExtents> { new ColumnWidthChangeExtents(col, col) };
             s.SetColumnWidth(col, resizeWidth);
@@ -398,12 +400,18 @@ namespace FarPoint.Win.Spread
             else { TopRow = Math.Max(0, TopRow - Math.Sign(e.Delta) * 3); Invalidate(); }
         }
         protected override bool IsInputKey(Keys keyData) => true;
+        /// <summary>A typed character goes to the grid (it starts the cell's edit), not to a menu as a mnemonic.</summary>
+        protected override bool IsInputChar(char charCode) => true;
         protected override void OnKeyDown(KeyEventArgs e)
         {
             base.OnKeyDown(e); if (e.Handled) return;
             var s = ActiveSheet; if (s == null) return;
             if (RunMappedAction(new Keystroke(e.KeyCode, e.Modifiers))) { e.Handled = true; return; }
             bool shift = e.Shift; int r = s.ActiveRowIndex, c = s.ActiveColumnIndex;
+            // Shift moves the corner of the selection that is not its anchor; the anchor stays (the active cell).
+            var sel = s.Models.Selection; var last = shift ? s.GetSelection(s.SelectionCount - 1) : null;
+            if (last != null && last.Row >= 0) r = last.Row < sel.anchorRow ? last.Row : last.Row + last.RowCount - 1;
+            if (last != null && last.Column >= 0) c = last.Column < sel.anchorColumn ? last.Column : last.Column + last.ColumnCount - 1;
             switch (e.KeyCode)
             {
                 case Keys.Up: MoveTo(r - 1, c, shift); break;
@@ -430,7 +438,9 @@ namespace FarPoint.Win.Spread
                 {
                     var name = m.Get(key); if (name == null) continue;
                     var a = actionMap.Get(name); if (a == null) return RunBuiltIn(name);
-                    a.PerformAction(view); return true;
+                    // An undoable action (Delete's clearing of the selection) keeps its undo state first, through the undo manager.
+                    if (!(a is UndoAction u)) a.PerformAction(view); else if (AllowUndo) UndoManager.PerformUndoAction(u); else if (u.SaveState()) u.PerformUndoAction(view);
+                    return true;
                 }
             return false;
         }
@@ -455,13 +465,13 @@ namespace FarPoint.Win.Spread
         {
             var s = ActiveSheet; if (s == null || s.RowCount == 0 || s.ColumnCount == 0) return;
             row = Math.Max(0, Math.Min(s.RowCount - 1, row)); column = Math.Max(0, Math.Min(s.ColumnCount - 1, column));
-            if (extend) { s.ActiveRowIndex = row; s.ActiveColumnIndex = column; s.Models.Selection.ExtendSelection(row, column); }
+            if (extend) s.Models.Selection.ExtendSelection(row, column);
             else
             {
-                s.SetActiveCell(row, column);
+                s.SetActiveCell(row, column); s.Models.Selection.AddSelection(row, column, 1, 1);
                 EnterCell?.Invoke(this, new EnterCellEventArgs(view, row, column));
             }
-            ShowActiveCell(VerticalPosition.Nearest, HorizontalPosition.Nearest);
+            ShowRow(0, row, VerticalPosition.Nearest); ShowColumn(0, column, HorizontalPosition.Nearest);
             OnSelectionChanged(s);
         }
         void OnSelectionChanged(SheetView s)
@@ -478,7 +488,7 @@ namespace FarPoint.Win.Spread
             var ct = s.CellTypeAt(s.ActiveRowIndex, s.ActiveColumnIndex);
             if (ct is CellType.CheckBoxCellType || ct is CellType.ButtonCellType) return;
             if (ct is CellType.ComboBoxCellType combo) { ShowCombo(s, combo, rc); return; }
-            editor.Bounds = rc; editor.Text = first ?? cell.Text; editor.Visible = true; editor.Focus();
+            editor.Bounds = rc; editor.Text = first ?? SheetView.FormatText(cell.Value); editor.Visible = true; editor.Focus();
             editor.SelectionStart = editor.Text.Length;
             OnEditModeOn();
         }

@@ -86,7 +86,7 @@ namespace FarPoint.Win.Spread
         int rowCount = 500, columnCount = 26;
         internal FpSpread owner;
 
-        public SheetView() { Models = new SheetModels(this); ColumnHeader = new SheetHeader(this, true); RowHeader = new SheetHeader(this, false); ColumnFooter = new SheetHeader(this, true); ColumnHeader.RowCount = 1; RowHeader.ColumnCount = 1; ColumnFooter.RowCount = 0; }
+        public SheetView() { Models = new SheetModels(this); Models.Selection.Changed += (o, e) => owner?.Invalidate(); ColumnHeader = new SheetHeader(this, true); RowHeader = new SheetHeader(this, false); ColumnFooter = new SheetHeader(this, true); ColumnHeader.RowCount = 1; RowHeader.ColumnCount = 1; ColumnFooter.RowCount = 0; }
         public SheetView(string name) : this() { SheetName = name; }
 
         public void BeginInit() { }

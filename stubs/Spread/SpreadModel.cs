@@ -48,10 +48,10 @@ namespace FarPoint.Win.Spread.Model
         }
         public void SetSelection(int row, int column, int rowCount, int columnCount)
         { ranges.Clear(); AddSelection(row, column, rowCount, columnCount); }
-        /// <summary>Extends the last range from its anchor to (row, column).</summary>
+        /// <summary>Extends the last range (with none, the anchor cell) from its anchor to (row, column).</summary>
         public void ExtendSelection(int row, int column)
         {
-            if (ranges.Count == 0) { AddSelection(row, column, 1, 1); return; }
+            if (ranges.Count == 0) ranges.Add(new CellRange(anchorRow, anchorColumn, 1, 1));
             var last = ranges[ranges.Count - 1];
             int r0 = Math.Min(anchorRow, row), c0 = Math.Min(anchorColumn, column);
             int rc = Math.Abs(row - anchorRow) + 1, cc = Math.Abs(column - anchorColumn) + 1;

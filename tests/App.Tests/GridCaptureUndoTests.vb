@@ -31,4 +31,24 @@ Public Class GridCaptureUndoTests
         spread.Press(Windows.Forms.Keys.Control Or Windows.Forms.Keys.Y)
         Assert.Null(sheet.GetValue(1, 2))
     End Sub
+
+    <Fact>
+    Public Sub CtrlXCutsTheBlockMarkedWithShiftArrows()
+        Dim spread As New KeyedSpread()
+        Dim sheet As New SheetView()
+        spread.Sheets.Add(sheet)
+        spread.GetActionMap().Put("cut", New BRAVATRO.MyCutCaptureAction())
+        spread.GetInputMap(InputMapMode.WhenFocused).Put(New Keystroke(Windows.Forms.Keys.X, Windows.Forms.Keys.Control), "cut")
+        For r As Integer = 0 To 3 : For c As Integer = 0 To 4 : sheet.SetValue(r, c, r * 10.0 + c) : Next : Next
+        sheet.SetActiveCell(2, 0)
+
+        ' From A3: Shift+Right three times, then Shift+Up marks A2:D3.
+        For Each k In {Windows.Forms.Keys.Right, Windows.Forms.Keys.Right, Windows.Forms.Keys.Right, Windows.Forms.Keys.Up}
+            spread.Press(Windows.Forms.Keys.Shift Or k)
+        Next
+        spread.Press(Windows.Forms.Keys.Control Or Windows.Forms.Keys.X)
+        Dim kept As String = ""
+        For r As Integer = 0 To 3 : For c As Integer = 0 To 4 : kept &= If(sheet.GetValue(r, c) Is Nothing, ".", "x") : Next : Next
+        Assert.Equal("xxxxx....x....xxxxxx", kept)
+    End Sub
 End Class
