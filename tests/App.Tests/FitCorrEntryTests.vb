@@ -228,17 +228,23 @@ Public Class FitCorrEntryTests
     End Sub
 
     <Fact>
-    Public Sub CurveFitDrawsTheRawResidualsAskedFor()
+    Public Sub CurveFitDrawsTheFunctionAndRawResidualsAskedFor()
         ' The straight line of CurveFitOfAStraightLine, and a fifth row without y (missing: left out of
         ' the fit and the plot), with its raw residual plot on (box 87): the plot (settings in record
         ' 128, blank: the defaults; edit switch 129 on, so its dialog is handed the chart's data) shows
-        ' y - (1 + 1.7 x) against x.
+        ' y - (1 + 1.7 x) against x. Its raw function plot (box 59, records 124/125 alike) is handed the
+        ' points (x, y) and draws the line with the 2.5 and 97.5 percent limits (boxes 35, 36) of the
+        ' residuals' spread fit.
         ChartMetafileTests.LoadChartDefaults()
         Dim records = LineFitRecords()
         records(87).Values(0) = 1 : records(128).Values(0) = "" : records(129).Values(0) = 1
-        Dim drawn As ChartStructures.ScatterPlotInType = Nothing
+        records(59).Values(0) = 1 : records(124).Values(0) = "" : records(125).Values(0) = 1
+        records(35).Values(0) = 2.5 : records(36).Values(0) = 97.5
+        Dim drawn, curve As ChartStructures.ScatterPlotInType
         Using t As New System.Windows.Forms.Timer With {.Interval = 50}
             AddHandler t.Tick, Sub()
+                                   Dim cf = System.Windows.Forms.Application.OpenForms.OfType(Of BRAVATRO.CFPlotFrm)().FirstOrDefault()
+                                   If cf IsNot Nothing AndAlso cf.Visible Then curve = cf.SPScatterPlotData : cf.Close() : Return
                                    Dim frm = System.Windows.Forms.Application.OpenForms.OfType(Of BRAVATRO.ScatterPlotFrm1)().FirstOrDefault()
                                    If frm Is Nothing OrElse Not frm.Visible Then Return
                                    t.Stop() : drawn = frm.Frm : frm.Close()
@@ -246,10 +252,11 @@ Public Class FitCorrEntryTests
             t.Start()
             WithSheet({New Object() {1, 2, 3, 4, 5}, New Object() {3, 4, 6, 8, ""}}, Sub(panel) Call New FitReportWriter().Run(394, records, panel))
         End Using
-        Assert.Equal(4, drawn.SPL.NumRows)
-        Dim residuals() As Double = {0.3, -0.4, -0.1, 0.2}
+        Assert.Equal(4, drawn.SPL.NumRows) : Assert.Equal(4, curve.SPL.NumRows)
+        Dim residuals() As Double = {0.3, -0.4, -0.1, 0.2}, ys() As Double = {3, 4, 6, 8}
         For i As Integer = 1 To 4
             Assert.Equal(CDbl(i), drawn.XYData(i).X) : Assert.Equal(residuals(i - 1), drawn.XYData(i).Y, 9)
+            Assert.Equal(CDbl(i), curve.XYData(i).X) : Assert.Equal(ys(i - 1), curve.XYData(i).Y)
         Next
     End Sub
 End Class

@@ -267,11 +267,21 @@ NotInheritable Partial Friend Class FitReportWriter
         If errorCode = 0 Then
             WriteNormalityTest(fit, residualFit)
             WriteResidualReport(fit, residualFit)
+            ' The fit of the residuals' spread: the same model under the second name set (Id 1), its sweep,
+            ' bounds and search as the fit's. Its parameters (with the fit's Z, Zlo and Zup, copied with it)
+            ' become FPTs, from which the function plots (records 59, 60: settings 124/125, 68/69) draw
+            ' their prediction limits.
+            residualFit.Id = 1
+            BuildModelStrings(residualFit)
+            RunSweep(residualFit)
+            ApplyBounds(residualFit)
+            RunMarquardtIterations(residualFit)
+            fit.FPTs = residualFit.FPT
+            PrepareRawPlot(0, 124, 125, fit, fit.FPT.LabTranY)
+            PrepareTransformedPlot(68, 69, fit)
         End If
         ' The residual plots whose switches are on (records 87, 88 and 90, 91), each from its settings
-        ' record and the edit switch after it. The function plots (PrepareRawPlot, PrepareTransformedPlot:
-        ' records 59, 60) stay uncalled: their limits read the fit of the residuals' spread (FPTs),
-        ' which no step makes.
+        ' record and the edit switch after it.
         PlotRawResiduals(0, 128, 129, fit, fit.FPT.LabTranY)
         PlotStandardizedResiduals(76, 77, fit)
         PlotTransformedResiduals(72, 73, fit)

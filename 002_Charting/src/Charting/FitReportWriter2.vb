@@ -275,10 +275,25 @@ Partial Friend NotInheritable Class FitReportWriter2
       StoreResults(fit)
       WriteAnovaTable(fit)
       WriteCorrelationTable(fit)
+      ' The fit of the residuals' spread, when it can be made: a copy of the fit whose Y is the absolute
+      ' transformed residual (PrepareTransformedData sizes its arrays from the copy's NumObs), the same
+      ' model under the second name set (Id 1), its regression, bounds and search as the fit's. Its
+      ' parameters (with the fit's Z, Zlo and Zup, copied with it) become FPTs, from which the function
+      ' plots (records 59, 60: settings 124/125, 68/69) draw their prediction limits.
+      Dim residualFit As CurveFit.CFitType = CType(fit.Clone, CurveFit.CFitType), status As Integer
+      PrepareTransformedData(fit, residualFit, status)
+      If status = 0 Then
+        residualFit.Id = 1
+        BuildModelStrings(residualFit)
+        ComputeRegression(residualFit)
+        ApplyParameterBounds(residualFit)
+        RunMarquardtFit(residualFit)
+        fit.FPTs = residualFit.FPT
+        SetRawPlotLabels(0, 124, 125, fit, fit.FPT.LabTranY)
+        SetTransPlotLabels(68, 69, fit)
+      End If
       ' The residual plots whose switches are on (records 87, 88 and 90, 91), each from its settings
-      ' record and the edit switch after it. The function plots (SetRawPlotLabels, SetTransPlotLabels:
-      ' records 59, 60) stay uncalled: their limits read the fit of the residuals' spread (FPTs),
-      ' which no step makes.
+      ' record and the edit switch after it.
       ShowResidualPlotRaw(0, 128, 129, fit, fit.FPT.LabTranY)
       ShowResidualPlotScaled(76, 77, fit)
       ShowResidualPlotTransformed(72, 73, fit)
