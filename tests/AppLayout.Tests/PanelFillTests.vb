@@ -52,12 +52,14 @@ Public Class PanelFillTests
         panel.Textbox1(21).Text = "1"
         panel.ValidateChildren(ValidationConstraints.None)
         panel.FileItems(1).PerformClick()
+        Dim cutOff As String = IO.Path.GetTempFileName()
+        IO.File.WriteAllLines(cutOff, IO.File.ReadAllLines(path).Take(16))
         IO.File.Delete(path)
         Assert.Equal("3", panel.Textbox1(21).Text)
         Assert.Equal("3", CType(panel.Field(21), SharedTypes.PanelObjType).V(0))
 
-        ' A file that is not a panel file is refused (its message closed here): the panel keeps its
-        ' entries and the file does not join the recent list.
+        ' A file that is not a panel file, or a panel file cut off, is refused (its message closed
+        ' here): the panel keeps its entries and the file does not join the recent list.
         Dim other As String = IO.Path.GetTempFileName()
         IO.File.WriteAllText(other, "not a panel file")
         Dim t As New Timer With {.Interval = 50}
@@ -66,12 +68,14 @@ Public Class PanelFillTests
                                If box IsNot Nothing Then box.Close()
                            End Sub
         t.Start()
-        PanelFiles.ReadFile(panel, other)
+        For Each refused As String In {other, cutOff}
+            PanelFiles.ReadFile(panel, refused)
+            IO.File.Delete(refused)
+            Assert.Equal("3", panel.Textbox1(21).Text)
+            Assert.Equal(path, panel.FileItems(1).ToolTipText)
+            Assert.False(panel.FileItems(2).Available)
+        Next
         t.Dispose()
-        IO.File.Delete(other)
-        Assert.Equal("3", panel.Textbox1(21).Text)
-        Assert.Equal(path, panel.FileItems(1).ToolTipText)
-        Assert.False(panel.FileItems(2).Available)
         panel.Dispose()
     End Sub
     <Fact>

@@ -48,10 +48,11 @@ Public Module FileChecker
         session.Writer.WriteLine(line)
     End Sub
 
-    ''' <summary>Reads the next item; at the end of the file value becomes Nothing.</summary>
+    ''' <summary>Reads the next item; reading past the end of the file fails, as a file read does.</summary>
     Public Sub ReadItem(ByVal session As DbSession, ByRef value As Object)
         Dim line As String = session.Reader.ReadLine()
-        If line Is Nothing OrElse line.Length < 2 Then
+        If line Is Nothing Then Throw New IO.EndOfStreamException()
+        If line.Length < 2 Then
             value = Nothing
             Exit Sub
         End If
