@@ -95,24 +95,27 @@ namespace FarPoint.Win.Spread.UndoRedo
         }
     }
 
-    /// <summary>Cuts the selected block to the clipboard; Undo puts the values back.</summary>
+    /// <summary>Cuts the selected block to the clipboard; Undo puts the values back, a redo clears the same block again.</summary>
     public class ClipboardCutUndoAction : BlockUndoAction
     {
         public override bool PerformUndoAction(object sender)
         {
+            if (sheet != null) { Keep(sheet, range); sheet.ClearRange(range.Row, range.Column, range.RowCount, range.ColumnCount, true); return true; }
             var s = SheetOf(sender); if (s == null) return false;
             Keep(s, FpSpread.SelectedBlock(s)); s.owner?.ClipboardCut(); return true;
         }
         public override string ToString() => "Cut";
     }
 
-    /// <summary>Pastes the clipboard at the active cell; Undo puts the old values back.</summary>
+    /// <summary>Pastes the clipboard at the active cell; Undo puts the old values back, a redo pastes the same text at the same cell.</summary>
     public class ClipboardPasteUndoAction : BlockUndoAction
     {
+        string text;
         public override bool PerformUndoAction(object sender)
         {
+            if (sheet != null) { sheet.SetActiveCell(range.Row, range.Column); Keep(sheet, range); FpSpread.PasteText(sheet, text); return true; }
             var s = SheetOf(sender); if (s == null) return false;
-            string text; try { text = System.Windows.Forms.Clipboard.GetText(); } catch (Exception) { text = ""; }
+            try { text = System.Windows.Forms.Clipboard.GetText(); } catch (Exception) { text = ""; }
             var lines = (text ?? "").Replace("\r\n", "\n").TrimEnd('\n').Split('\n'); int cols = 1;
             foreach (var l in lines) cols = Math.Max(cols, l.Split('\t').Length);
             Keep(s, new CellRange(s.ActiveRowIndex, s.ActiveColumnIndex, lines.Length, cols)); s.owner?.ClipboardPaste(); return true;

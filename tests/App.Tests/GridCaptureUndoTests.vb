@@ -51,4 +51,31 @@ Public Class GridCaptureUndoTests
         For r As Integer = 0 To 3 : For c As Integer = 0 To 4 : kept &= If(sheet.GetValue(r, c) Is Nothing, ".", "x") : Next : Next
         Assert.Equal("xxxxx....x....xxxxxx", kept)
     End Sub
+    <Fact>
+    Public Sub CtrlYPutsTheUndonePasteBackWhereItWas()
+        Dim spread As New KeyedSpread()
+        Dim sheet As New SheetView()
+        spread.Sheets.Add(sheet)
+        Dim keys = spread.GetInputMap(InputMapMode.WhenFocused)
+        For Each a In {New Object() {"copy", New BRAVATRO.MyCopyCaptureAction(), Windows.Forms.Keys.C}, New Object() {"paste", New BRAVATRO.MyPasteCaptureAction(), Windows.Forms.Keys.V},
+                       New Object() {"undo", New BRAVATRO.MyUndoCaptureAction(), Windows.Forms.Keys.Z}, New Object() {"redo", New BRAVATRO.MyRedoCaptureAction(), Windows.Forms.Keys.Y}}
+            spread.GetActionMap().Put(a(0), a(1))
+            keys.Put(New Keystroke(a(2), Windows.Forms.Keys.Control), a(0))
+        Next
+        sheet.SetValue(0, 0, "a") : sheet.SetValue(0, 1, "b") : sheet.SetValue(5, 5, "z")
+        sheet.SetActiveCell(0, 0)
+        spread.Press(Windows.Forms.Keys.Shift Or Windows.Forms.Keys.Right)
+        spread.Press(Windows.Forms.Keys.Control Or Windows.Forms.Keys.C)
+        sheet.SetActiveCell(3, 2)
+        spread.Press(Windows.Forms.Keys.Control Or Windows.Forms.Keys.V)
+        spread.Press(Windows.Forms.Keys.Control Or Windows.Forms.Keys.Z)
+        Assert.Null(sheet.GetValue(3, 2))
+        ' Another cell copied and another cell active before the redo.
+        sheet.SetActiveCell(5, 5)
+        spread.Press(Windows.Forms.Keys.Control Or Windows.Forms.Keys.C)
+        sheet.SetActiveCell(7, 0)
+        spread.Press(Windows.Forms.Keys.Control Or Windows.Forms.Keys.Y)
+        Assert.Equal({"a", "b"}, {sheet.GetValue(3, 2), sheet.GetValue(3, 3)})
+        Assert.Null(sheet.GetValue(7, 0))
+    End Sub
 End Class
