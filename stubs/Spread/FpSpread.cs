@@ -438,8 +438,10 @@ namespace FarPoint.Win.Spread
                 {
                     var name = m.Get(key); if (name == null) continue;
                     var a = actionMap.Get(name); if (a == null) return RunBuiltIn(name);
-                    // An undoable action (Delete's clearing of the selection) keeps its undo state first, through the undo manager.
-                    if (!(a is UndoAction u)) a.PerformAction(view); else if (AllowUndo) UndoManager.PerformUndoAction(u); else if (u.SaveState()) u.PerformUndoAction(view);
+                    // An undoable action (Delete's clearing of the selection) is made anew for each key (it takes the grid that has
+                    // the focus) and keeps its undo state first, through the undo manager.
+                    if (!(a is UndoAction)) a.PerformAction(view);
+                    else { var u = (UndoAction)Activator.CreateInstance(a.GetType(), true); if (AllowUndo) UndoManager.PerformUndoAction(u); else if (u.SaveState()) u.PerformUndoAction(view); }
                     return true;
                 }
             return false;

@@ -51,4 +51,26 @@ Public Class GridCaptureUndoTests
         For r As Integer = 0 To 3 : For c As Integer = 0 To 4 : kept &= If(sheet.GetValue(r, c) Is Nothing, ".", "x") : Next : Next
         Assert.Equal("xxxxx....x....xxxxxx", kept)
     End Sub
+
+    <Fact>
+    Public Sub DeleteInTheVariableSheetClearsItsCellAndLeavesTheDataSheet()
+        Dim grid As BRAVATRO.GridForm = Charting.AppContext.ChartFormFactory.GetMainForm()
+        Charting.ReportSettings.SessionFolder = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())).FullName & IO.Path.DirectorySeparatorChar
+        ' Delete bound on both grids as the window's load binds it, while the data grid is the active pane.
+        grid.ActivePane = Charting.ImportSettings.EditTarget.Grid
+        Charting.ExportHelpers.ConfigureKeyBindings(grid.FpSpread1, True)
+        Charting.ExportHelpers.ConfigureKeyBindings(grid.FpSpread2, True)
+        Dim data = grid.FpSpread1.ActiveSheet, names = grid.FpSpread2.ActiveSheet
+        data.SetValue(0, 0, 5.0) : data.SetActiveCell(0, 0) : data.AddSelection(0, 0, 1, 1)
+        names.SetValue(0, 1, "Height") : names.SetActiveCell(0, 1) : names.AddSelection(0, 1, 1, 1)
+        ' A press on the variable sheet, then Delete there.
+        grid.ActivePane = Charting.ImportSettings.EditTarget.VarInfo
+        Try
+            GetType(FpSpread).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid.FpSpread2, {New KeyEventArgs(Keys.Delete)})
+        Finally
+            grid.ActivePane = Charting.ImportSettings.EditTarget.Grid
+        End Try
+        Assert.Null(names.GetValue(0, 1))
+        Assert.Equal(5.0, CDbl(data.GetValue(0, 0)))
+    End Sub
 End Class

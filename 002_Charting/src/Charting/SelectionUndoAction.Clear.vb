@@ -1,9 +1,11 @@
 Namespace Charting
     Partial Friend NotInheritable Class SelectionUndoAction
 
-        ''' <summary>Clears the selection of the sheet in the data window's active pane.</summary>
+        ''' <summary>Clears the selection of the sheet in the data window's grid that has the focus (whose Delete key
+        ''' or Edit > Clear runs the action), else in its active pane.</summary>
         Friend Sub New()
-            _sheet = AppContext.ChartFormFactory.ActiveForm().ActiveSpread().ActiveSheet
+            Dim form As BRAVATRO.GridForm = AppContext.ChartFormFactory.ActiveForm()
+            _sheet = If(form.FpSpread1.ContainsFocus, form.FpSpread1, If(form.FpSpread2.ContainsFocus, form.FpSpread2, form.ActiveSpread())).ActiveSheet
         End Sub
 
         ''' <summary>Clears the values of the selected ranges (saved for Undo by SaveUndoState).</summary>
