@@ -438,9 +438,7 @@ namespace FarPoint.Win.Spread
                 {
                     var name = m.Get(key); if (name == null) continue;
                     var a = actionMap.Get(name); if (a == null) return RunBuiltIn(name);
-                    // An undoable action (Delete's clearing of the selection) keeps its undo state first, through the undo manager.
-                    if (!(a is UndoAction u)) a.PerformAction(view); else if (AllowUndo) UndoManager.PerformUndoAction(u); else if (u.SaveState()) u.PerformUndoAction(view);
-                    return true;
+                    a.PerformAction(view); return true;
                 }
             return false;
         }

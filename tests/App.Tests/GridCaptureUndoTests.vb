@@ -78,4 +78,21 @@ Public Class GridCaptureUndoTests
         Assert.Equal({"a", "b"}, {sheet.GetValue(3, 2), sheet.GetValue(3, 3)})
         Assert.Null(sheet.GetValue(7, 0))
     End Sub
+
+    <Fact>
+    Public Sub DeleteInTheVariableSheetClearsItsCellAndLeavesTheDataSheet()
+        Dim grid As BRAVATRO.GridForm = Charting.AppContext.ChartFormFactory.GetMainForm()
+        Charting.ReportSettings.SessionFolder = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())).FullName & IO.Path.DirectorySeparatorChar
+        ' Delete bound on both grids as the window's load binds it, while the data grid is the active pane.
+        grid.ActivePane = Charting.ImportSettings.EditTarget.Grid
+        Charting.ExportHelpers.ConfigureKeyBindings(grid.FpSpread1, True)
+        Charting.ExportHelpers.ConfigureKeyBindings(grid.FpSpread2, True)
+        Dim data = grid.FpSpread1.ActiveSheet, names = grid.FpSpread2.ActiveSheet
+        data.SetValue(0, 0, 5.0) : data.SetActiveCell(0, 0) : data.AddSelection(0, 0, 1, 1)
+        names.SetValue(0, 1, "Height") : names.SetActiveCell(0, 1) : names.AddSelection(0, 1, 1, 1)
+        ' Delete pressed in the variable sheet.
+        GetType(FpSpread).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid.FpSpread2, {New KeyEventArgs(Keys.Delete)})
+        Assert.Null(names.GetValue(0, 1))
+        Assert.Equal(5.0, CDbl(data.GetValue(0, 0)))
+    End Sub
 End Class
