@@ -143,6 +143,12 @@ Public NotInheritable Class ValueOrderFrm
         End With
     End Sub
 
+    Private Sub ListBox_ValueOrder_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles ListBox_ValueOrder.SelectedIndexChanged
+        Btn_ValUp.Enabled = AppHelpers.CanMoveSelection(Enums._UpDown.Up, ListBox_ValueOrder)
+        Btn_ValDown.Enabled = AppHelpers.CanMoveSelection(Enums._UpDown.Down, ListBox_ValueOrder)
+        Btn_Delete.Enabled = ListBox_ValueOrder.SelectedItems.Count > 0
+    End Sub
+
     Private Sub ShowControlValues()
         VarC = ExportHelpers.GetActiveIndex()
         ExportHelpers.ReadVarInfoField(ImportSettings.VariableField.All, VarC, VarInfo)
