@@ -172,4 +172,46 @@ Public Class DataDialogJobsTests
             grid.ResetWorkbook()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub AListConditionListsTheValuesOfItsColumnToTick()
+        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
+        grid.ResetWorkbook()
+        grid.GrdFrmLoadedFlag = True
+        grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 0, "Colour")
+        grid.GrdFrmLoadedFlag = False
+        ReportSettings.DataEntryMode = 0
+        ' A text column, as a text file's import marks it.
+        ExportHelpers.ApplyCellChange(ValueModule.DataKind.Text2, ImportSettings.VariableField.ColumnSpan, 1)
+        ExportHelpers.SetCellValueSafe(grid.DataSheet, 1, 1, "red") : ExportHelpers.SetCellValueSafe(grid.DataSheet, 2, 1, "blue") : ExportHelpers.SetCellValueSafe(grid.DataSheet, 3, 1, "red")
+        Dim values As String() = Nothing
+        Dim t As New Windows.Forms.Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               ' The variable picker that the list condition's button opens: its first name, OK.
+                               Dim picker = Windows.Forms.Application.OpenForms.OfType(Of BRAVATRO.VarSelFrm)().FirstOrDefault(Function(f) f.Visible)
+                               If picker IsNot Nothing Then
+                                   Dim names = DirectCast(GetField(picker, "_VarsListBox"), Windows.Forms.ListBox)
+                                   If names.Items.Count > 0 Then names.SelectedIndex = 0 : picker.btnOK.PerformClick()
+                                   Return
+                               End If
+                               Dim editor = Windows.Forms.Application.OpenForms.OfType(Of BRAVATRO.FilterEditFrmNew)().FirstOrDefault(Function(f) f.Visible)
+                               If editor Is Nothing OrElse values IsNot Nothing Then Return
+                               values = {}
+                               ' The click waits for the picker, so it runs after this tick.
+                               editor.BeginInvoke(Sub()
+                                                      editor.Btn_NewListCondition.PerformClick()
+                                                      values = editor.CheckedListBox1.Items.Cast(Of Object)().Select(Function(v) CStr(v)).ToArray()
+                                                      editor.DialogResult = Windows.Forms.DialogResult.Cancel
+                                                  End Sub)
+                           End Sub
+        t.Start()
+        Try
+            ' Data > Filter.
+            grid.FilterSubs(3)
+        Finally
+            t.Dispose()
+            grid.ResetWorkbook()
+        End Try
+        Assert.Equal(New String() {"blue", "red"}, values)
+    End Sub
 End Class

@@ -34,11 +34,12 @@ Partial Module ImportSettings
     ''' <summary>The kind of a filter condition.</summary>
     Enum ConditionKind
         None2 = 0
-        Compare
         [Equal]
         NotEqual
         List
         Range
+        ' The list condition under the name the filter editor's add button and save use.
+        Compare = List
     End Enum
 
     ''' <summary>The display format of the values of a variable selection.</summary>
