@@ -184,7 +184,7 @@ Public Class DataDialogJobsTests
         ' A text column, as a text file's import marks it.
         ExportHelpers.ApplyCellChange(ValueModule.DataKind.Text2, ImportSettings.VariableField.ColumnSpan, 1)
         ExportHelpers.SetCellValueSafe(grid.DataSheet, 1, 1, "red") : ExportHelpers.SetCellValueSafe(grid.DataSheet, 2, 1, "blue") : ExportHelpers.SetCellValueSafe(grid.DataSheet, 3, 1, "red")
-        Dim values As String() = Nothing
+        Dim values As String() = Nothing, conditionText As String = ""
         Dim t As New Windows.Forms.Timer With {.Interval = 50}
         AddHandler t.Tick, Sub()
                                ' The variable picker that the list condition's button opens: its first name, OK.
@@ -201,6 +201,7 @@ Public Class DataDialogJobsTests
                                editor.BeginInvoke(Sub()
                                                       editor.Btn_NewListCondition.PerformClick()
                                                       values = editor.CheckedListBox1.Items.Cast(Of Object)().Select(Function(v) CStr(v)).ToArray()
+                                                      conditionText = CStr(editor.ListBox_FilterConditions.Items(0))
                                                       editor.DialogResult = Windows.Forms.DialogResult.Cancel
                                                   End Sub)
                            End Sub
@@ -213,5 +214,6 @@ Public Class DataDialogJobsTests
             grid.ResetWorkbook()
         End Try
         Assert.Equal(New String() {"blue", "red"}, values)
+        Assert.StartsWith("Colour", conditionText)
     End Sub
 End Class

@@ -10,11 +10,14 @@ Partial Module ImportSettings
         Compact
         Padded
         Raw
-        Filter
-        List
-        AsOneList
-        AsNumberTwo
-        OrigVariable
+        ' The same styles under the names their callers use: a condition's string (Filter, List,
+        ' AsNumberTwo) is Standard, the filter editor's list of conditions (AsOneList) is Padded and
+        ' a column's own filter text, read back with the column's name beside it (OrigVariable), is Raw.
+        Filter = Standard
+        List = Standard
+        AsOneList = Padded
+        AsNumberTwo = Standard
+        OrigVariable = Raw
     End Enum
 
     ''' <summary>

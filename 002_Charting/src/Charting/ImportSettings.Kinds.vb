@@ -9,11 +9,14 @@ Partial Module ImportSettings
         LessOrEqual
         GreaterThan
         GreaterOrEqual
-        [Equal]
-        NotEqual
-        [And]
-        [Or]
         SimpleNumbers
+        ' The same rules under the names their callers use: the condition's text reads Equal and
+        ' NotEqual, the filter editor's list buttons store Or (equal to one of the values) and And
+        ' (equal to none of them).
+        [Equal] = EqualTo
+        NotEqual = NotEqualTo
+        [Or] = EqualTo
+        [And] = NotEqualTo
     End Enum
 
     ''' <summary>How the conditions of a filter are joined and whether they include or exclude.</summary>
@@ -22,13 +25,14 @@ Partial Module ImportSettings
         [And]
         [Or]
         [Not]
-        AndCombine
-        OrCombine
         AndType
         OrType
         Blank
         Inclusive
         InExclusive
+        ' A range's two bounds, joined as the filter editor stores them (And, Or).
+        AndCombine = [And]
+        OrCombine = [Or]
     End Enum
 
     ''' <summary>The kind of a filter condition.</summary>
