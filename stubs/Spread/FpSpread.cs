@@ -218,7 +218,6 @@ namespace FarPoint.Win.Spread
             for (int i = 0; i < r.RowCount; i++) { for (int j = 0; j < r.ColumnCount; j++) { if (j > 0) sb.Append('\t'); sb.Append(SheetView.FormatText(s.GetValue(r.Row + i, r.Column + j))); } sb.Append("\r\n"); }
             try { if (sb.Length > 0) Clipboard.SetText(sb.ToString()); } catch (Exception) { }
         }
-        internal void ClipboardCut() { ClipboardCopy(); var s = ActiveSheet; if (s == null) return; var r = SelectedBlock(s); s.ClearRange(r.Row, r.Column, r.RowCount, r.ColumnCount, true); }
         public void ClipboardPaste() => ClipboardPaste(ClipboardPasteOptions.All);
         public void ClipboardPaste(ClipboardPasteOptions options)
         {

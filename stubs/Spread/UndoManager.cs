@@ -100,9 +100,9 @@ namespace FarPoint.Win.Spread.UndoRedo
     {
         public override bool PerformUndoAction(object sender)
         {
-            if (sheet != null) { Keep(sheet, range); sheet.ClearRange(range.Row, range.Column, range.RowCount, range.ColumnCount, true); return true; }
-            var s = SheetOf(sender); if (s == null) return false;
-            Keep(s, FpSpread.SelectedBlock(s)); s.owner?.ClipboardCut(); return true;
+            var s = sheet;
+            if (s == null) { s = SheetOf(sender); if (s == null) return false; range = FpSpread.SelectedBlock(s); FpSpread.CopyBlock(s, range); }
+            Keep(s, range); s.ClearRange(range.Row, range.Column, range.RowCount, range.ColumnCount, true); return true;
         }
         public override string ToString() => "Cut";
     }
@@ -113,12 +113,17 @@ namespace FarPoint.Win.Spread.UndoRedo
         string text;
         public override bool PerformUndoAction(object sender)
         {
-            if (sheet != null) { sheet.SetActiveCell(range.Row, range.Column); Keep(sheet, range); FpSpread.PasteText(sheet, text); return true; }
-            var s = SheetOf(sender); if (s == null) return false;
-            try { text = System.Windows.Forms.Clipboard.GetText(); } catch (Exception) { text = ""; }
-            var lines = (text ?? "").Replace("\r\n", "\n").TrimEnd('\n').Split('\n'); int cols = 1;
-            foreach (var l in lines) cols = Math.Max(cols, l.Split('\t').Length);
-            Keep(s, new CellRange(s.ActiveRowIndex, s.ActiveColumnIndex, lines.Length, cols)); s.owner?.ClipboardPaste(); return true;
+            var s = sheet;
+            if (s == null)
+            {
+                s = SheetOf(sender); if (s == null) return false;
+                try { text = System.Windows.Forms.Clipboard.GetText(); } catch (Exception) { text = ""; }
+                var lines = (text ?? "").Replace("\r\n", "\n").TrimEnd('\n').Split('\n'); int cols = 1;
+                foreach (var l in lines) cols = Math.Max(cols, l.Split('\t').Length);
+                range = new CellRange(s.ActiveRowIndex, s.ActiveColumnIndex, lines.Length, cols);
+            }
+            else s.SetActiveCell(range.Row, range.Column);
+            Keep(s, range); FpSpread.PasteText(s, text); return true;
         }
         public override string ToString() => "Paste";
     }
