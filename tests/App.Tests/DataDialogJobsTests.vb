@@ -216,4 +216,70 @@ Public Class DataDialogJobsTests
         Assert.Equal(New String() {"blue", "red"}, values)
         Assert.StartsWith("Colour", conditionText)
     End Sub
+    <Fact>
+    Public Sub EachChoiceOfTheVariablesFilterAddsAListConditionWithThatLogic()
+        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
+        For Each notEqual In {False, True}
+            grid.ResetWorkbook()
+            grid.GrdFrmLoadedFlag = True
+            grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 0, "Colour")
+            grid.GrdFrmLoadedFlag = False
+            ExportHelpers.ApplyCellChange(ValueModule.DataKind.Text2, ImportSettings.VariableField.ColumnSpan, 1)
+            ExportHelpers.SetCellValueSafe(grid.DataSheet, 1, 1, "red") : ExportHelpers.SetCellValueSafe(grid.DataSheet, 2, 1, "blue")
+            Dim values As String() = Nothing, conditionText As String = "", logicShown As Boolean, ticks As Integer
+            Dim t As New Windows.Forms.Timer With {.Interval = 50}
+            AddHandler t.Tick, Sub()
+                                   Dim chooser = Windows.Forms.Application.OpenForms.OfType(Of BRAVATRO.ChoiceFrm)().FirstOrDefault(Function(f) f.Visible)
+                                   If chooser IsNot Nothing Then
+                                       chooser.RadioButtonNotEqual.Checked = notEqual : chooser.RadioButtonEqual.Checked = Not notEqual
+                                       chooser.OKButton.PerformClick()
+                                       Return
+                                   End If
+                                   Dim editor = Windows.Forms.Application.OpenForms.OfType(Of BRAVATRO.FilterEditFrmNew)().FirstOrDefault(Function(f) f.Visible)
+                                   ticks += 1
+                                   If editor Is Nothing OrElse (Not editor.Panel_ListCondition.Visible AndAlso ticks < 40) Then Return
+                                   values = editor.CheckedListBox1.Items.Cast(Of Object)().Select(Function(v) CStr(v)).ToArray()
+                                   conditionText = CStr(editor.ListBox_FilterConditions.Items(0))
+                                   logicShown = If(notEqual, editor.RB_ListNotEq, editor.RB_ListEq).Checked
+                                   editor.DialogResult = Windows.Forms.DialogResult.Cancel
+                               End Sub
+            t.Start()
+            Try
+                ' Data > VariableInfo > Filter on the first column.
+                grid.FilterSubs(5)
+            Finally
+                t.Dispose()
+                grid.Context.Filter.NumConditions = 0
+                grid.ResetWorkbook()
+            End Try
+            Assert.Equal(New String() {"blue", "red"}, values)
+            Assert.StartsWith("Colour", conditionText)
+            Assert.True(logicShown)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub InsertValuesAddsTheColumnsUnlistedValuesAfterTheSavedOrder()
+        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
+        grid.ResetWorkbook()
+        grid.GrdFrmLoadedFlag = True
+        grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 0, "Height")
+        grid.GrdFrmLoadedFlag = False
+        For row = 1 To 4
+            ExportHelpers.SetCellValueSafe(grid.DataSheet, row, 1, {160, 172, 181, 155}(row - 1))
+        Next
+        ' A custom order saved without 155.
+        ExportHelpers.ApplyCellChange("160" & ValueModule.DefaultCode & "172" & ValueModule.DefaultCode & "181", ImportSettings.VariableField.Footer, 1)
+        Dim frm As New BRAVATRO.ValueOrderFrm()
+        Try
+            ' What the dialog's activation runs, then Custom and Insert Values.
+            Press(frm, "ShowControlValues")
+            frm.RB_Custom.Checked = True
+            Press(frm, "Btn_InsertValues_Click", frm, EventArgs.Empty)
+            Assert.Equal(New String() {"160", "172", "181", "155"}, frm.ListBox_ValueOrder.Items.Cast(Of Object)().Select(Function(v) CStr(v)).ToArray())
+        Finally
+            frm.Dispose()
+            grid.ResetWorkbook()
+        End Try
+    End Sub
 End Class

@@ -330,7 +330,9 @@ Public NotInheritable Class ValueOrderFrm
     End Sub
 
     Private Sub Btn_InsertValues_Click(sender As System.Object, e As System.EventArgs) Handles Btn_InsertValues.Click
-        SetListBox(VarInfo.DataType, VarInfo.ValueOrder, RB_Alphabet.Checked, False)
+        ' The list already holds the saved order, so only the column's values not yet listed are
+        ' added.
+        SetListBox(VarInfo.DataType, "", True, False)
     End Sub
 
     Private Sub RB_Changed_Click(sender As System.Object, e As System.EventArgs) Handles RB_Alphabet.Click, RB_Custom.Click

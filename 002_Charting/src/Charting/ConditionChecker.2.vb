@@ -73,8 +73,10 @@ Restart:
                 varName = ReportSettings.ColumnLabels(column)
             End If
             .VarName = varName
-            .ConditionType = kind
-            .ListLogic = ImportSettings.LogicRule.EqualTo
+            ' Equal and NotEqual, the variable's filter chooser's two choices, are a list
+            ' condition with that logic.
+            .ConditionType = If(kind = ImportSettings.ConditionKind.Equal OrElse kind = ImportSettings.ConditionKind.NotEqual, ImportSettings.ConditionKind.List, kind)
+            .ListLogic = If(kind = ImportSettings.ConditionKind.NotEqual, ImportSettings.LogicRule.NotEqualTo, ImportSettings.LogicRule.EqualTo)
             .ListValues = ""
             .RangeLogic1 = ImportSettings.LogicRule.GreaterOrEqual
             .RangeLogic2 = ImportSettings.LogicRule.LessOrEqual
