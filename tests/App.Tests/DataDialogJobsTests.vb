@@ -184,6 +184,28 @@ Public Class DataDialogJobsTests
         ' A text column, as a text file's import marks it.
         ExportHelpers.ApplyCellChange(ValueModule.DataKind.Text2, ImportSettings.VariableField.ColumnSpan, 1)
         ExportHelpers.SetCellValueSafe(grid.DataSheet, 1, 1, "red") : ExportHelpers.SetCellValueSafe(grid.DataSheet, 2, 1, "blue") : ExportHelpers.SetCellValueSafe(grid.DataSheet, 3, 1, "red")
+        Dim result = ListConditionOfTheFirstColumn(grid)
+        Assert.Equal(New String() {"blue", "red"}, result.Values)
+        Assert.StartsWith("Colour", result.Text)
+    End Sub
+
+    <Fact>
+    Public Sub AListConditionListsTheValuesOfATypedNumericColumn()
+        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
+        grid.ResetWorkbook()
+        grid.GrdFrmLoadedFlag = True
+        grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 0, "Height")
+        grid.GrdFrmLoadedFlag = False
+        ReportSettings.DataEntryMode = 0
+        ' Typed into the grid, never formatted: the type cell stays empty, which reads as the numeric kind.
+        Dim heights = {160.0, 172.0, 181.0, 155.0}
+        For r = 1 To 4 : ExportHelpers.SetCellValueSafe(grid.DataSheet, r, 1, heights(r - 1)) : Next
+        Assert.Null(ExportHelpers.GetFieldValue(ImportSettings.VariableField.ColumnSpan, 1))
+        Assert.Equal(New String() {"155", "160", "172", "181"}, ListConditionOfTheFirstColumn(grid).Values)
+    End Sub
+
+    ' Data > Filter, a new list condition on the first variable: the values its panel lists to tick and its line.
+    Private Shared Function ListConditionOfTheFirstColumn(ByVal grid As BRAVATRO.GridForm) As (Values As String(), Text As String)
         Dim values As String() = Nothing, conditionText As String = ""
         Dim t As New Windows.Forms.Timer With {.Interval = 50}
         AddHandler t.Tick, Sub()
@@ -213,7 +235,6 @@ Public Class DataDialogJobsTests
             t.Dispose()
             grid.ResetWorkbook()
         End Try
-        Assert.Equal(New String() {"blue", "red"}, values)
-        Assert.StartsWith("Colour", conditionText)
-    End Sub
+        Return (values, conditionText)
+    End Function
 End Class

@@ -6,7 +6,9 @@ Partial Module ValueModule
     ''' charts read from it.
     ''' </summary>
     Enum DataKind
-        dt_NotDefined = 0
+        ' The first three are numbered as the variable sheet's type cell holds them (Ascending2 0,
+        ' Text2 1, Date2 2); dt_NotDefined is a number no type cell holds.
+        dt_NotDefined = -1
         Ascending2
         Text2
         Date2
