@@ -200,8 +200,10 @@ Public Class DataDialogJobsTests
         ' Typed into the grid, never formatted: the type cell stays empty, which reads as the numeric kind.
         Dim heights = {160.0, 172.0, 181.0, 155.0}
         For r = 1 To 4 : ExportHelpers.SetCellValueSafe(grid.DataSheet, r, 1, heights(r - 1)) : Next
+        ' A longer second column leaves the fifth height missing, listed after the values.
+        For r = 1 To 5 : ExportHelpers.SetCellValueSafe(grid.DataSheet, r, 2, r) : Next
         Assert.Null(ExportHelpers.GetFieldValue(ImportSettings.VariableField.ColumnSpan, 1))
-        Assert.Equal(New String() {"155", "160", "172", "181"}, ListConditionOfTheFirstColumn(grid).Values)
+        Assert.Equal(New String() {"155", "160", "172", "181", StringTable2.GetText(175844)}, ListConditionOfTheFirstColumn(grid).Values)
     End Sub
 
     ' Data > Filter, a new list condition on the first variable: the values its panel lists to tick and its line.
@@ -221,9 +223,13 @@ Public Class DataDialogJobsTests
                                values = {}
                                ' The click waits for the picker, so it runs after this tick.
                                editor.BeginInvoke(Sub()
-                                                      editor.Btn_NewListCondition.PerformClick()
-                                                      values = editor.CheckedListBox1.Items.Cast(Of Object)().Select(Function(v) CStr(v)).ToArray()
-                                                      conditionText = CStr(editor.ListBox_FilterConditions.Items(0))
+                                                      Try
+                                                          editor.Btn_NewListCondition.PerformClick()
+                                                          values = editor.CheckedListBox1.Items.Cast(Of Object)().Select(Function(v) CStr(v)).ToArray()
+                                                          conditionText = CStr(editor.ListBox_FilterConditions.Items(0))
+                                                      Catch ex As Exception
+                                                          values = {ex.GetType().Name}
+                                                      End Try
                                                       editor.DialogResult = Windows.Forms.DialogResult.Cancel
                                                   End Sub)
                            End Sub

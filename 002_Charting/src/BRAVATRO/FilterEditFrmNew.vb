@@ -145,10 +145,9 @@ Partial Public NotInheritable Class FilterEditFrmNew
     Private _isEditing As Boolean
     Private _isDirty As Boolean
     ''' <summary>
-    ''' Strings start as Nothing, and a comparison with "" through the = operator treats Nothing as
-    ''' equal to it, while methods such as Length throw on it.
+    ''' The value list's missing-value entry, the missing token that BuildFilterString writes for it.
     ''' </summary>
-    Private _filterExpression As String
+    Private _filterExpression As String = StringTable2.GetText(175844)
     Private _isDirty2 As Boolean
     Private _isListMode As Boolean
     Private _conditionKind As Global.Charting.ValueModule.DataKind
