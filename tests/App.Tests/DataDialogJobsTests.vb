@@ -206,9 +206,23 @@ Public Class DataDialogJobsTests
         Assert.Equal(New String() {"155", "160", "172", "181", StringTable2.GetText(175844)}, ListConditionOfTheFirstColumn(grid).Values)
     End Sub
 
-    ' Data > Filter, a new list condition on the first variable: the values its panel lists to tick and its line.
-    Private Shared Function ListConditionOfTheFirstColumn(ByVal grid As BRAVATRO.GridForm) As (Values As String(), Text As String)
-        Dim values As String() = Nothing, conditionText As String = ""
+    <Fact>
+    Public Sub OkOnAListConditionWritesTheColumnsFilter()
+        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
+        grid.ResetWorkbook()
+        grid.GrdFrmLoadedFlag = True
+        grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 0, "Weight")
+        grid.GrdFrmLoadedFlag = False
+        For r = 1 To 3 : ExportHelpers.SetCellValueSafe(grid.DataSheet, r, 1, r * 10.0 + 50) : Next
+        Dim filter = ListConditionOfTheFirstColumn(grid, "70").Filter
+        Assert.Contains("70", filter)
+        Assert.DoesNotContain("60", filter)
+    End Sub
+
+    ' Data > Filter, a new list condition on the first variable: the values its panel lists to tick and its line;
+    ' with a value to tick, OK, and the column's filter that OK writes.
+    Private Shared Function ListConditionOfTheFirstColumn(ByVal grid As BRAVATRO.GridForm, Optional ByVal tick As String = Nothing) As (Values As String(), Text As String, Filter As String)
+        Dim values As String() = Nothing, conditionText As String = "", filter As String = Nothing
         Dim t As New Windows.Forms.Timer With {.Interval = 50}
         AddHandler t.Tick, Sub()
                                ' The variable picker that the list condition's button opens: its first name, OK.
@@ -227,6 +241,11 @@ Public Class DataDialogJobsTests
                                                           editor.Btn_NewListCondition.PerformClick()
                                                           values = editor.CheckedListBox1.Items.Cast(Of Object)().Select(Function(v) CStr(v)).ToArray()
                                                           conditionText = CStr(editor.ListBox_FilterConditions.Items(0))
+                                                          If tick IsNot Nothing Then
+                                                              editor.CheckedListBox1.SetItemChecked(Array.IndexOf(values, tick), True)
+                                                              editor.Btn_OK.PerformClick()
+                                                              Return
+                                                          End If
                                                       Catch ex As Exception
                                                           values = {ex.GetType().Name}
                                                       End Try
@@ -237,11 +256,13 @@ Public Class DataDialogJobsTests
         Try
             ' Data > Filter.
             grid.FilterSubs(3)
+            filter = CStr(ExportHelpers.GetFieldValue(ImportSettings.VariableField.Filter2, 1))
         Finally
             t.Dispose()
+            grid.Context.Filter.NumConditions = 0
             grid.ResetWorkbook()
         End Try
-        Return (values, conditionText)
+        Return (values, conditionText, filter)
     End Function
 
     <Fact>

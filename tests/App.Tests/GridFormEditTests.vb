@@ -20,6 +20,18 @@ Public Class GridFormEditTests
     End Sub
 
     <Fact>
+    Public Sub ViewSplitterCollapsesThePanelBesideTheSheetsAndRestoresIt()
+        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
+        ' The panel opened by dragging the splitter.
+        grid.SplitContainer1.SplitterDistance = grid.SplitContainer1.Panel1MinSize + 100
+        Dim before = grid.SplitContainer1.SplitterDistance
+        grid.Menu_View_Splitter.PerformClick()
+        Assert.Equal(grid.SplitContainer1.Panel1MinSize, grid.SplitContainer1.SplitterDistance)
+        grid.Menu_View_Splitter.PerformClick()
+        Assert.Equal(before, grid.SplitContainer1.SplitterDistance)
+    End Sub
+
+    <Fact>
     Public Sub AnEditedSheetAsksToSaveOnNew()
         Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
         grid.ResetFileInfo()

@@ -341,7 +341,7 @@ Partial Public NotInheritable Class GridForm
             SplitContainer1.SplitterDistance = _lastSplitterDistance
             FormulaViewButton.Image = DpiScaler.ResizeImage(ImageResources.Panel_Collapse_Dark, 1, True)
 
-            ToolTipHelper.MakeToolTip(RightFormulaPanelToolTip, FormulaViewButton, ReportSettings.Tooltips(35))
+            ToolTipHelper.MakeToolTip(RightFormulaPanelToolTip, FormulaViewButton, ReportSettings.ToolTipTexts(35))
             ShowLeftFormulaPanelMenu.Text = "Show Parent Node"
         Else
             ' The current distance is kept so that expanding restores it.
@@ -349,7 +349,7 @@ Partial Public NotInheritable Class GridForm
             SplitContainer1.SplitterDistance = SplitContainer1.Panel1MinSize
             FormulaViewButton.Image = DpiScaler.ResizeImage(ImageResources.Panel_Expand_Dark, 1, True)
 
-            ToolTipHelper.MakeToolTip(RightFormulaPanelToolTip, FormulaViewButton, ReportSettings.Tooltips(34))
+            ToolTipHelper.MakeToolTip(RightFormulaPanelToolTip, FormulaViewButton, ReportSettings.ToolTipTexts(34))
             ShowLeftFormulaPanelMenu.Text = "Hide Parent Node"
         End If
 

@@ -324,7 +324,7 @@ Partial Public NotInheritable Class ValueLabelFrm
                         ' names from 1 to SortColumnIndex. With no match, ImmediateChoice keeps
                         ' _currentIndex and that column's labels are loaded again.
                         For ctr As Integer = 1 To ReportSettings.SortColumnIndex
-                            If LocalChoice = ReportSettings.VarListUpper(ctr) Then
+                            If LocalChoice = ReportSettings.UpperVarNames(ctr) Then
                                 ImmediateChoice = ctr
                                 Exit For
                             End If

@@ -278,7 +278,7 @@ Public NotInheritable Class ValueOrderFrm
                         End If
                     End If
                 ElseIf SortBlanks = False Then
-                    Dim MsgResult As MsgBoxResult = MsgBox(AppHelpers.TruncateName(ReportSettings.VarTitleCase(VarC), 20) & " - no values found to be inserted", MsgBoxStyle.OkOnly, StringTable2.GetText(323459))
+                    Dim MsgResult As MsgBoxResult = MsgBox(AppHelpers.TruncateName(ReportSettings.VarNames(VarC), 20) & " - no values found to be inserted", MsgBoxStyle.OkOnly, StringTable2.GetText(323459))
                 End If
             End If
 

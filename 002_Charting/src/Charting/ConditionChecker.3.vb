@@ -66,7 +66,7 @@ Partial Module ConditionChecker
             VarNames(x) = UCase(VarNames(x))
             For y As Integer = 1 To ReportSettings.SortColumnIndex
                 ' Compared exactly against the upper-cased name.
-                If VarNames(x) = ReportSettings.VariableNames(y) Then
+                If VarNames(x) = ReportSettings.UpperVarNames(y) Then
                     ColNum = y
                     Exit For
                 End If

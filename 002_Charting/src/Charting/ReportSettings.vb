@@ -474,7 +474,6 @@ Module ReportSettings
     Public TitlesDelimiter As String = ChrW(&HE025)
     Public TitlesSeparator As String = ChrW(&HE026)
     Public Tolerance As Double = 0.0000000001
-    Public Tooltips() As String
     Public ToolTipTexts() As String = TipTexts
     Public TotalWt As Double
     Public TwoDigitYearCutoff As Integer = (Globalization.CultureInfo.CurrentCulture.Calendar.TwoDigitYearMax Mod 100) + 1
@@ -492,9 +491,7 @@ Module ReportSettings
     Public VariablesEdited As Boolean
     Public VarList() As String
     Public VarListPage As Integer
-    Public VarListUpper() As String
     Public VarNames() As String
-    Public VarTitleCase() As String
     Public vbmaxsym As Integer
     Public ViewOption As Integer
     Public VName() As String
