@@ -159,6 +159,10 @@ Partial Public NotInheritable Class ValueLabelFrm
         Return ImportSettings.LabelSource.NamedList
     End Function
 
+    Private Sub EditListClick(sender As System.Object, e As System.EventArgs) Handles EditListButton.Click
+        EditValueLabelList(ListNamesBox.SelectedIndex + _arrayBase)
+    End Sub
+
     Public Sub EditValueLabelList(ByVal Index As Integer)
         Dim I As New ValueLabelFrm(_currentIndex, AppContext.ChartFormFactory.GetMainForm().WorkbookState.LabelLists(Index), Me)
         If I.ShowDialog() = Windows.Forms.DialogResult.OK Then
