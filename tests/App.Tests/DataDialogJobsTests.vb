@@ -117,6 +117,38 @@ Public Class DataDialogJobsTests
     End Sub
 
     <Fact>
+    Public Sub InsertValuesOnAListBeingEditedLoadsTheVariableChosenByName()
+        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
+        grid.ResetWorkbook()
+        grid.GrdFrmLoadedFlag = True
+        grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 0, "Height")
+        grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 1, "Weight")
+        grid.GrdFrmLoadedFlag = False
+        For r = 1 To 4 : ExportHelpers.SetCellValueSafe(grid.DataSheet, r, 1, {160.0, 172.0, 181.0, 155.0}(r - 1)) : Next
+        For r = 1 To 3 : ExportHelpers.SetCellValueSafe(grid.DataSheet, r, 2, r * 10.0 + 50) : Next
+        Dim t As New Windows.Forms.Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               ' The variable picker: Height, OK.
+                               Dim picker = Windows.Forms.Application.OpenForms.OfType(Of BRAVATRO.VarSelFrm)().FirstOrDefault(Function(f) f.Visible)
+                               If picker Is Nothing Then Return
+                               Dim names = DirectCast(GetField(picker, "_VarsListBox"), Windows.Forms.ListBox)
+                               If names.Items.Count = 0 Then Return
+                               names.SelectedIndex = names.FindStringExact("Height") : picker.btnOK.PerformClick()
+                           End Sub
+        ' A saved list edited on its own (mode 1), opened from the second column.
+        Dim dialog As New BRAVATRO.ValueLabelFrm(2, New ImportSettings.ValueLabelListType With {.Name = "List1"}, grid)
+        t.Start()
+        Try
+            Press(dialog, "OnApplyClick", Nothing, EventArgs.Empty)
+            Assert.Equal(New Object() {155.0, 160.0, 172.0, 181.0}, Enumerable.Range(1, 4).Select(Function(r) ExportHelpers.GetCellValue(dialog.SpreadSheet, r, 1)).ToArray())
+        Finally
+            t.Dispose()
+            dialog.Dispose()
+            grid.ResetWorkbook()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub TheVariablePickerListsTheNamesTypedInTheVariableSheet()
         Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
         grid.ResetWorkbook()

@@ -308,7 +308,7 @@ Partial Public NotInheritable Class ValueLabelFrm
 
         If GetUserChoice Then
             If _formMode = 1 Then
-                LocalChoice = ReportSettings.VarList(ImmediateChoice)
+                LocalChoice = ReportSettings.VarNames(ImmediateChoice)
                 ' If the variable dialog is cancelled, nothing is loaded and _currentIndex stays
                 ' unchanged.
                 If Not VarSelFrm.SelectVariable(LocalChoice, False, True, StringTable2.GetText(319012), "", Me) Then

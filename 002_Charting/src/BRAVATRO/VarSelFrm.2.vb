@@ -162,7 +162,7 @@ Partial Public NotInheritable Class VarSelFrm
             _variableCount = ReportSettings.SortColumnIndex
 
             'Set variable lists
-            ExportHelpers.AppendVariableLines(ColumnNames, ColumnLabels, True, ImportSettings.VariableField.Column2)
+            ExportHelpers.AppendVariableLines(ColumnNames, ColumnLabels, False, ImportSettings.VariableField.Column2)
 
             ReDim ItemValues(_variableCount)
             ReDim SelectedVarNames(_variableCount)

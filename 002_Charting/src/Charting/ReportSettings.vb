@@ -489,7 +489,6 @@ Module ReportSettings
     Public VariableNames() As String
     Public VariableOrder() As Integer
     Public VariablesEdited As Boolean
-    Public VarList() As String
     Public VarListPage As Integer
     Public VarNames() As String
     Public vbmaxsym As Integer
