@@ -192,7 +192,7 @@ Partial Public NotInheritable Class ValueLabelFrm
             Case 1 'No list selected
 
                 FileBrowseButton.Visible = True
-                EditListButton.Visible = False
+                EditListButton.Visible = True
                 If ListNamesBox.SelectedIndex >= 0 Then
                     ListLabel.Text = "Current List : " & FormatHelpers.GeneralUnTic(CStr(ListNamesBox.SelectedItem), False) & " (Read-Only, Press Allow Edit to Change)"
                 Else
