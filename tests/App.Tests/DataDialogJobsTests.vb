@@ -3,6 +3,16 @@ Imports Charting
 
 ' The data window's dialogs, each through its own methods on the main window's sheets.
 Public Class DataDialogJobsTests
+    ' A new workbook with the names typed into the variable sheet's name row.
+    Private Shared Function NewWorkbookNamed(ParamArray names() As String) As BRAVATRO.GridForm
+        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
+        grid.ResetWorkbook()
+        grid.GrdFrmLoadedFlag = True
+        For i = 0 To names.Length - 1 : grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, i, names(i)) : Next
+        grid.GrdFrmLoadedFlag = False
+        Return grid
+    End Function
+
     Private Shared Sub Press(ByVal dialog As Object, ByVal handler As String, ParamArray args() As Object)
         dialog.GetType().GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dialog, If(args.Length = 0, Nothing, args))
     End Sub
@@ -118,12 +128,7 @@ Public Class DataDialogJobsTests
 
     <Fact>
     Public Sub InsertValuesOnAListBeingEditedLoadsTheVariableChosenByName()
-        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
-        grid.ResetWorkbook()
-        grid.GrdFrmLoadedFlag = True
-        grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 0, "Height")
-        grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 1, "Weight")
-        grid.GrdFrmLoadedFlag = False
+        Dim grid = NewWorkbookNamed("Height", "Weight")
         For r = 1 To 4 : ExportHelpers.SetCellValueSafe(grid.DataSheet, r, 1, {160.0, 172.0, 181.0, 155.0}(r - 1)) : Next
         For r = 1 To 3 : ExportHelpers.SetCellValueSafe(grid.DataSheet, r, 2, r * 10.0 + 50) : Next
         Dim t As New Windows.Forms.Timer With {.Interval = 50}
@@ -207,11 +212,7 @@ Public Class DataDialogJobsTests
 
     <Fact>
     Public Sub AListConditionListsTheValuesOfItsColumnToTick()
-        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
-        grid.ResetWorkbook()
-        grid.GrdFrmLoadedFlag = True
-        grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 0, "Colour")
-        grid.GrdFrmLoadedFlag = False
+        Dim grid = NewWorkbookNamed("Colour")
         ReportSettings.DataEntryMode = 0
         ' A text column, as a text file's import marks it.
         ExportHelpers.ApplyCellChange(ValueModule.DataKind.Text2, ImportSettings.VariableField.ColumnSpan, 1)
@@ -223,11 +224,7 @@ Public Class DataDialogJobsTests
 
     <Fact>
     Public Sub AListConditionListsTheValuesOfATypedNumericColumn()
-        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
-        grid.ResetWorkbook()
-        grid.GrdFrmLoadedFlag = True
-        grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 0, "Height")
-        grid.GrdFrmLoadedFlag = False
+        Dim grid = NewWorkbookNamed("Height")
         ReportSettings.DataEntryMode = 0
         ' Typed into the grid, never formatted: the type cell stays empty, which reads as the numeric kind.
         Dim heights = {160.0, 172.0, 181.0, 155.0}
@@ -240,11 +237,7 @@ Public Class DataDialogJobsTests
 
     <Fact>
     Public Sub OkOnAListConditionWritesTheColumnsFilter()
-        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
-        grid.ResetWorkbook()
-        grid.GrdFrmLoadedFlag = True
-        grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 0, "Weight")
-        grid.GrdFrmLoadedFlag = False
+        Dim grid = NewWorkbookNamed("Weight")
         For r = 1 To 3 : ExportHelpers.SetCellValueSafe(grid.DataSheet, r, 1, r * 10.0 + 50) : Next
         Dim filter = ListConditionOfTheFirstColumn(grid, "70").Filter
         Assert.Contains("70", filter)
@@ -301,10 +294,7 @@ Public Class DataDialogJobsTests
     Public Sub EachChoiceOfTheVariablesFilterAddsAListConditionWithThatLogic()
         Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
         For Each notEqual In {False, True}
-            grid.ResetWorkbook()
-            grid.GrdFrmLoadedFlag = True
-            grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 0, "Colour")
-            grid.GrdFrmLoadedFlag = False
+            NewWorkbookNamed("Colour")
             ExportHelpers.ApplyCellChange(ValueModule.DataKind.Text2, ImportSettings.VariableField.ColumnSpan, 1)
             ExportHelpers.SetCellValueSafe(grid.DataSheet, 1, 1, "red") : ExportHelpers.SetCellValueSafe(grid.DataSheet, 2, 1, "blue")
             Dim values As String() = Nothing, conditionText As String = "", logicShown As Boolean, ticks As Integer
@@ -341,11 +331,7 @@ Public Class DataDialogJobsTests
 
     <Fact>
     Public Sub InsertValuesAddsTheColumnsUnlistedValuesAfterTheSavedOrder()
-        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
-        grid.ResetWorkbook()
-        grid.GrdFrmLoadedFlag = True
-        grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 0, "Height")
-        grid.GrdFrmLoadedFlag = False
+        Dim grid = NewWorkbookNamed("Height")
         For row = 1 To 4
             ExportHelpers.SetCellValueSafe(grid.DataSheet, row, 1, {160, 172, 181, 155}(row - 1))
         Next
