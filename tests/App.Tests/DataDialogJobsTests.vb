@@ -349,4 +349,33 @@ Public Class DataDialogJobsTests
             grid.ResetWorkbook()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub ASecondActivationOfTheValueOrderKeepsAnUnsavedMove()
+        Dim grid = NewWorkbookNamed("Height")
+        For row = 1 To 4
+            ExportHelpers.SetCellValueSafe(grid.DataSheet, row, 1, {160, 172, 181, 155}(row - 1))
+        Next
+        Dim frm As New BRAVATRO.ValueOrderFrm()
+        Dim listed = Function() frm.ListBox_ValueOrder.Items.Cast(Of Object)().Select(Function(v) CStr(v)).ToArray()
+        Try
+            ' Custom and Down on 155 (first alphabetically), then a second activation, as after a
+            ' message box closes.
+            Press(frm, "ValueOrderFrm_Activated", frm, EventArgs.Empty)
+            frm.RB_Custom.Checked = True
+            frm.ListBox_ValueOrder.SelectedIndex = Array.IndexOf(listed(), "155")
+            Press(frm, "Btn_ValDown_Click", frm, EventArgs.Empty)
+            Press(frm, "ValueOrderFrm_Activated", frm, EventArgs.Empty)
+            Dim moved = New String() {"160", "155", "172", "181"}
+            Assert.Equal(moved, listed())
+            Assert.True(frm.RB_Custom.Checked)
+            Press(frm, "Btn_OK_Click", frm, EventArgs.Empty)
+            Dim info As ImportSettings.VarInfoType
+            ExportHelpers.ReadVarInfoField(ImportSettings.VariableField.All, 1, info)
+            Assert.Equal(String.Join(ValueModule.DefaultCode, moved), info.ValueOrder)
+        Finally
+            frm.Dispose()
+            grid.ResetWorkbook()
+        End Try
+    End Sub
 End Class

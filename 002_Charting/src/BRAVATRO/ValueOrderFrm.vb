@@ -15,11 +15,8 @@ Public NotInheritable Class ValueOrderFrm
             Btn_InsertValues.Left = ListBox_ValueOrder.Left - 1
             Btn_InsertValues.Width = ListBox_ValueOrder.Width + 2
             Btn_Delete.Top = ListBox_ValueOrder.Bottom - Btn_Delete.Height + 1
+            ShowControlValues()
         End If
-
-        ' This runs on every activation, so each one reloads the list from the column's saved
-        ' settings and drops unsaved edits.
-        ShowControlValues()
 
         AppHelpers.PositionForm(AppHelpers.FormPosition.CenterOnParent, GridForm, Me)
         CameFromGrdFrm = True
