@@ -244,6 +244,43 @@ Public Class DataDialogJobsTests
         Assert.DoesNotContain("60", filter)
     End Sub
 
+    <Fact>
+    Public Sub DeleteOnTheSelectedConditionThenOkKeepsTheOtherAndEmptiesItsFilter()
+        Dim grid = NewWorkbookNamed("Height", "Weight")
+        For r = 1 To 3 : ExportHelpers.SetCellValueSafe(grid.DataSheet, r, 1, r * 10.0 + 150) : ExportHelpers.SetCellValueSafe(grid.DataSheet, r, 2, r * 10.0 + 50) : Next
+        ' Height's list condition (160 ticked) and Weight's (70 ticked), in their filter fields as an earlier OK wrote them.
+        For Each c In {("Height", "160"), ("Weight", "70")}
+            ConditionChecker.AddCondition(grid.Context.Filter, ImportSettings.ConditionKind.List, c.Item1)
+            grid.Context.Filter.Conditions(grid.Context.Filter.NumConditions).ListValues = c.Item2
+            grid.Context.Filter.Conditions(grid.Context.Filter.NumConditions).ConditionComplete = True
+        Next
+        ConditionChecker.BuildVariableFilters(grid.Context.Filter)
+        Dim lines As String() = Nothing
+        Dim t As New Windows.Forms.Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               ' The editor, once its layout has listed Height's values to tick.
+                               Dim editor = Windows.Forms.Application.OpenForms.OfType(Of BRAVATRO.FilterEditFrmNew)().FirstOrDefault(Function(f) f.Visible)
+                               If editor Is Nothing OrElse editor.CheckedListBox1.Items.Count = 0 OrElse lines IsNot Nothing Then Return
+                               ' Weight's line, Delete, then OK.
+                               editor.ListBox_FilterConditions.SelectedIndex = 1
+                               editor.Btn_DeleteCondition.PerformClick()
+                               lines = editor.ListBox_FilterConditions.Items.Cast(Of Object)().Select(Function(v) CStr(v)).ToArray()
+                               editor.Btn_OK.PerformClick()
+                           End Sub
+        t.Start()
+        Try
+            ' Data > Filter.
+            grid.FilterSubs(3)
+            Assert.StartsWith("Height", Assert.Single(lines))
+            Assert.Contains("160", CStr(ExportHelpers.GetFieldValue(ImportSettings.VariableField.Filter2, 1)))
+            Assert.Null(ExportHelpers.GetFieldValue(ImportSettings.VariableField.Filter2, 2))
+        Finally
+            t.Dispose()
+            grid.Context.Filter.NumConditions = 0
+            grid.ResetWorkbook()
+        End Try
+    End Sub
+
     ' Data > Filter, a new list condition on the first variable: the values its panel lists to tick and its line;
     ' with a value to tick, OK, and the column's filter that OK writes.
     Private Shared Function ListConditionOfTheFirstColumn(ByVal grid As BRAVATRO.GridForm, Optional ByVal tick As String = Nothing) As (Values As String(), Text As String, Filter As String)

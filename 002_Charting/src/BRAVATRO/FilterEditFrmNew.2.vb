@@ -237,6 +237,18 @@ Partial Public NotInheritable Class FilterEditFrmNew
 
     End Sub
 
+    Private Sub HandleDeleteConditionClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Btn_DeleteCondition.Click
+        ' An empty list has no selected condition, and then nothing is deleted.
+        If ListBox_FilterConditions.SelectedIndex < 0 Then Exit Sub
+        ConditionChecker.DeleteCondition(ListBox_FilterConditions.SelectedIndex + 1, _currentFilter)
+        ' The list is filled again from what remains. The All/Any choice is kept, and the condition
+        ' it selects counts as newly selected, so its value lists are rebuilt.
+        _currentFilter.ConditionCombineType = If(RB_Any.Checked, CombineType.OrType, CombineType.AndType)
+        _selectedConditionIndex = 0
+        _isDirty2 = True
+        LoadConditionList()
+    End Sub
+
     Private Sub SaveCurrentCondition()
         Dim FilterString As String
         ' _selectedConditionIndex must lie between 1 and NumConditions.
