@@ -244,9 +244,17 @@ Public Class DataDialogJobsTests
         Assert.DoesNotContain("60", filter)
     End Sub
 
+    <Fact>
+    Public Sub ClearingTheFiltersEmptiesTheColumnsFilter()
+        Dim grid = NewWorkbookNamed("Weight")
+        For r = 1 To 3 : ExportHelpers.SetCellValueSafe(grid.DataSheet, r, 1, r * 10.0 + 50) : Next
+        ' Data > VariableInfo > Formats after the OK.
+        Assert.Null(ListConditionOfTheFirstColumn(grid, "70", 2).Filter)
+    End Sub
+
     ' Data > Filter, a new list condition on the first variable: the values its panel lists to tick and its line;
-    ' with a value to tick, OK, and the column's filter that OK writes.
-    Private Shared Function ListConditionOfTheFirstColumn(ByVal grid As BRAVATRO.GridForm, Optional ByVal tick As String = Nothing) As (Values As String(), Text As String, Filter As String)
+    ' with a value to tick, OK, and the column's filter that OK writes (or that FilterSubs(thenSubNo) leaves after it).
+    Private Shared Function ListConditionOfTheFirstColumn(ByVal grid As BRAVATRO.GridForm, Optional ByVal tick As String = Nothing, Optional ByVal thenSubNo As Integer = 0) As (Values As String(), Text As String, Filter As String)
         Dim values As String() = Nothing, conditionText As String = "", filter As String = Nothing
         Dim t As New Windows.Forms.Timer With {.Interval = 50}
         AddHandler t.Tick, Sub()
@@ -281,6 +289,7 @@ Public Class DataDialogJobsTests
         Try
             ' Data > Filter.
             grid.FilterSubs(3)
+            If thenSubNo <> 0 Then grid.FilterSubs(thenSubNo)
             filter = CStr(ExportHelpers.GetFieldValue(ImportSettings.VariableField.Filter2, 1))
         Finally
             t.Dispose()

@@ -18,6 +18,7 @@ Partial Module ConditionChecker
             .Context.Filter.Statement = ""
             .Context.Filter.HasError = False
             .Context.FilterActive = False
+            BuildVariableFilters(.Context.Filter)
         End With
         SetFilterMode(False)
     End Sub
