@@ -60,4 +60,26 @@ Public Class GridFormEditTests
         Assert.Equal(StringTable2.GetText(271882), asked)
         Assert.Equal(5.0, CDbl(grid.DataSheet.GetValue(0, 0)))
     End Sub
+
+    <Fact>
+    Public Sub APressOnTheVariableSheetMakesItsRowTheActiveVariable()
+        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
+        grid.ResetWorkbook()
+        grid.GrdFrmLoadedFlag = True
+        grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 0, "Height")
+        grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 1, "Weight")
+        grid.GrdFrmLoadedFlag = False
+        grid.SwitchSheet(ImportSettings.ViewMode2.Hidden)
+        Dim press = grid.GetType().GetMethod("spr_PreviewMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Dim click As New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)
+        ' A1 active in the data sheet; a click on Weight's row of the variable sheet.
+        grid.DataSheet.SetActiveCell(0, 0)
+        press.Invoke(grid, {grid.FpSpread2, click})
+        grid.VarInfoSheetVertical.SetActiveCell(1, 0)
+        Assert.Equal("Weight", ExportHelpers.GetFieldValue(ImportSettings.VariableField.Column2, ExportHelpers.GetActiveIndex()))
+        ' A click back on column A of the data sheet.
+        press.Invoke(grid, {grid.FpSpread1, click})
+        Assert.Equal("Height", ExportHelpers.GetFieldValue(ImportSettings.VariableField.Column2, ExportHelpers.GetActiveIndex()))
+        grid.SwitchSheet(ImportSettings.ViewMode2.Primary)
+    End Sub
 End Class

@@ -5,7 +5,8 @@ Partial Module ImportSettings
     Enum EditTarget
         Grid = 0
         VarInfo
-        Presentation
+        ' The variable information sheet under the name ExportHelpers.GetActiveIndex reads.
+        Presentation = VarInfo
     End Enum
 
     ''' <summary>Where the cell being edited comes from, and how the grid's cell events are taken meanwhile.</summary>
