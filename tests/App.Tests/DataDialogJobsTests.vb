@@ -378,9 +378,7 @@ Public Class DataDialogJobsTests
     <Fact>
     Public Sub InsertValuesAddsTheColumnsUnlistedValuesAfterTheSavedOrder()
         Dim grid = NewWorkbookNamed("Height")
-        For row = 1 To 4
-            ExportHelpers.SetCellValueSafe(grid.DataSheet, row, 1, {160, 172, 181, 155}(row - 1))
-        Next
+        For row = 1 To 4 : ExportHelpers.SetCellValueSafe(grid.DataSheet, row, 1, {160, 172, 181, 155}(row - 1)) : Next
         ' A custom order saved without 155.
         ExportHelpers.ApplyCellChange("160" & ValueModule.DefaultCode & "172" & ValueModule.DefaultCode & "181", ImportSettings.VariableField.Footer, 1)
         Dim frm As New BRAVATRO.ValueOrderFrm()
@@ -399,9 +397,7 @@ Public Class DataDialogJobsTests
     <Fact>
     Public Sub ASecondActivationOfTheValueOrderKeepsAnUnsavedMove()
         Dim grid = NewWorkbookNamed("Height")
-        For row = 1 To 4
-            ExportHelpers.SetCellValueSafe(grid.DataSheet, row, 1, {160, 172, 181, 155}(row - 1))
-        Next
+        For row = 1 To 4 : ExportHelpers.SetCellValueSafe(grid.DataSheet, row, 1, {160, 172, 181, 155}(row - 1)) : Next
         Dim frm As New BRAVATRO.ValueOrderFrm()
         Dim listed = Function() frm.ListBox_ValueOrder.Items.Cast(Of Object)().Select(Function(v) CStr(v)).ToArray()
         Try
