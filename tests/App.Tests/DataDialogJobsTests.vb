@@ -4,7 +4,7 @@ Imports Charting
 ' The data window's dialogs, each through its own methods on the main window's sheets.
 Public Class DataDialogJobsTests
     ' A new workbook with the names typed into the variable sheet's name row.
-    Private Shared Function NewWorkbookNamed(ParamArray names() As String) As BRAVATRO.GridForm
+    Friend Shared Function NewWorkbookNamed(ParamArray names() As String) As BRAVATRO.GridForm
         Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
         grid.ResetWorkbook()
         grid.GrdFrmLoadedFlag = True

@@ -63,12 +63,7 @@ Public Class GridFormEditTests
 
     <Fact>
     Public Sub APressOnTheVariableSheetMakesItsRowTheActiveVariable()
-        Dim grid As BRAVATRO.GridForm = AppContext.ChartFormFactory.GetMainForm()
-        grid.ResetWorkbook()
-        grid.GrdFrmLoadedFlag = True
-        grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 0, "Height")
-        grid.VarInfoSheet.SetValue(ImportSettings.VariableField.Column2, 1, "Weight")
-        grid.GrdFrmLoadedFlag = False
+        Dim grid = DataDialogJobsTests.NewWorkbookNamed("Height", "Weight")
         grid.SwitchSheet(ImportSettings.ViewMode2.Hidden)
         Dim press = grid.GetType().GetMethod("spr_PreviewMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         Dim click As New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)
