@@ -67,11 +67,12 @@ namespace Extreme
         internal static bool IsInitialized => initialized;
 
         /// <summary>
-        /// Duplicates are ignored, and the event fires only for a newly added implementation. The
-        /// list must already exist, which means EnsureInitialized has run.
+        /// Duplicates are ignored, and the event fires only for a newly added implementation. If
+        /// the list does not exist yet, EnsureInitialized is run first.
         /// </summary>
         public static void AddImplementation(T implementation)
         {
+            if (implementations == null) EnsureInitialized();
             if (!implementations.Contains(implementation))
             {
                 implementations.Add(implementation);
