@@ -340,7 +340,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
 								if (this.storage.Offset <
 									u.storage.Offset + this.storage.Stride * index &&
 									this.storage.Offset + this.storage.Stride * (this.length - 1) >=
-								u.storage.Offset * this.storage.Stride * index)
+								u.storage.Offset + this.storage.Stride * index)
 									copyArraySlice = false;
 							}
 							else
@@ -779,8 +779,8 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
 		{
 			if (object.ReferenceEquals(function, null))
 				throw new ArgumentNullException("function");
-			int endIndex = storage.Offset + this.storage.Stride * this.length;
-			for (int index = storage.Offset; index < endIndex; index += storage.Stride)
+			int index = storage.Offset;
+			for (int i = 0; i < this.length; i++, index += storage.Stride)
 				this.storage.Values[index] = function(storage.Values[index]);
 			return this;
 		}
