@@ -448,22 +448,22 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </summary>
         private Vector<T> CopyToDense(DenseVector<T> source, int destinationOffset)
         {
-            // A temporary buffer is used unless the two views are known to be laid out so a direct
-            // copy is acceptable.
-            bool useTemp = true;
+            // The copy is direct unless the two views may share elements, which takes a temporary
+            // buffer.
+            bool useTemp = false;
 
             // Overlap matters only when both vectors use the same array.
             if (source.storage.Values == this.storage.Values)
             {
-                // Different strides on a shared array always take the direct copy.
+                // Different strides on a shared array always take the buffer.
                 if (source.storage.Stride == this.storage.Stride)
                 {
                     if (storage.Stride == 1)
                     {
-                        // Contiguous case: the direct copy is chosen when the destination start
-                        // lies after this vector's start and no later than its end.
+                        // Contiguous case: the buffer is used when the destination start lies
+                        // after this vector's start and no later than its end.
                         if ((storage.Offset < source.storage.Offset + destinationOffset) && (storage.Offset + Length >= source.storage.Offset + destinationOffset))
-                            useTemp = false;
+                            useTemp = true;
                     }
                     else
                     {
@@ -471,17 +471,15 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                         // the two views never touch the same element, so the direct copy is used.
                         if (((source.storage.Offset - storage.Offset) % storage.Stride) == 0)
                         {
-                            // The condition multiplies the destination offset by the stride on the
-                            // right-hand side.
-                            if ((storage.Offset < source.storage.Offset + storage.Stride * destinationOffset) && (storage.Offset + storage.Stride * (Length - 1) >= source.storage.Offset * storage.Stride * destinationOffset))
-                                useTemp = false;
+                            if ((storage.Offset < source.storage.Offset + storage.Stride * destinationOffset) && (storage.Offset + storage.Stride * (Length - 1) >= source.storage.Offset + storage.Stride * destinationOffset))
+                                useTemp = true;
                         }
                         else
                             useTemp = false;
                     }
                 }
                 else
-                    useTemp = false;
+                    useTemp = true;
             }
             if (!useTemp)
             {
