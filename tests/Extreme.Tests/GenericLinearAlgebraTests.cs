@@ -54,5 +54,23 @@ namespace Extreme.Tests
             for (int i = 0; i < 3; i++)
                 Assert.Equal(dense[i], x[i], 12);
         }
+
+        [Fact]
+        public void CopyToAnOverlappingStridedViewOfTheSameArrayReadsEveryValueFirst()
+        {
+            // Elements 0, 2, 4, 6 go to 2, 4, 6, 8 of the same array: a plain forward copy would
+            // write 0 into position 2 before reading it.
+            var values = new double[] { 0, 1, 2, 3, 4, 5, 6, 7, 8 };
+            var all = Vector<double>.Create(values, true);
+            all.GetSubvector(0, 6, 2, Intent.Writable).CopyTo(all.GetSubvector(2, 8, 2, Intent.Writable), 0);
+            Assert.Equal(new double[] { 0, 1, 0, 3, 2, 5, 4, 7, 6 }, values);
+
+            // The complex vector with the target one element on: 0, 2, 4, 6 go to 6, 8, 10, 12.
+            var complex = new DoubleComplex[13];
+            for (int i = 0; i < 13; i++) complex[i] = new DoubleComplex(i, 0);
+            var whole = new Extreme.Mathematics.LinearAlgebra.Complex.ComplexDenseVector(13, complex, 0, 1);
+            whole.GetSubvector(0, 6, 2).CopyTo(whole.GetSubvector(4, 12, 2), 1);
+            Assert.Equal(new double[] { 4, 0, 2, 4, 6 }, new[] { complex[4].Re, complex[6].Re, complex[8].Re, complex[10].Re, complex[12].Re });
+        }
     }
 }
