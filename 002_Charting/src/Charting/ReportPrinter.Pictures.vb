@@ -5,10 +5,10 @@ Namespace Charting
 Partial Module ReportPrinter
 
 	'主要功能：设定位图位置。
-    Sub InsertPictures(ByRef recCount As Integer, ByRef recLabe As String, ByRef tarSectionPositon As Integer, ByRef leftPosition As Integer, ByRef textPosition As Integer, ByRef fileSpec() As String, ByRef PositonCount As Integer, ByRef PositonType() As String, ByRef SectionStyle As PlotData.RulerType(), ByRef SectionReplaceFlag() As PlotData.SectionListType, ByRef mCurrentWmfStruct As PlotData.HeType, ByRef nullArray As Integer)
+    Sub InsertPictures(ByRef recCount As Integer, ByRef label As String, ByRef sectionIndex As Integer, ByRef leftPosition As Integer, ByRef textPosition As Integer, ByRef fileSpec() As String, ByRef sectionCount As Integer, ByRef PositonType() As String, ByRef SectionStyle As PlotData.RulerType(), ByRef SectionReplaceFlag() As PlotData.SectionListType, ByRef mCurrentWmfStruct As PlotData.HeType, ByRef nullArray As Integer)
 
-        Dim wordsCounter As Integer
-        Dim words_CounterPics As Integer
+        Dim pictureIndex As Integer
+        Dim pictureInRow As Integer
         ' Zero or negative counts write nothing at all, not even the title or label. fileSpec is
         ' read from index 1 to recCount, so it must hold at least recCount entries above index 0.
         If recCount <= 0 Then Exit Sub
@@ -41,14 +41,14 @@ Partial Module ReportPrinter
             ' value writes none of them.
             If nullArray = 0 Then
                 WriteCell("", 0, mCurrentWmfStruct)
-                WriteLabel(recLabe, recLabe, 0, mCurrentWmfStruct)
+                WriteLabel(label, label, 0, mCurrentWmfStruct)
 				
                 SetPosition(mCurrentWmfStruct, 0, 0)
 				WriteCell(ResourceStrings.GetString(509425), 0, mCurrentWmfStruct)
 			End If
         End With
 		
-		AddSection(leftPosition, tarSectionPositon, PositonCount, SectionReplaceFlag)
+		AddSection(leftPosition, sectionIndex, sectionCount, SectionReplaceFlag)
 		
 		SetPosition(mCurrentWmfStruct, 0, 0)
 		If nullArray = 0 Then
@@ -67,21 +67,21 @@ Partial Module ReportPrinter
 				' tab nor break, and the middle ones get a tab before. The last one gets a tab
 				' before and a line break after, and it also resets the row counter.
 				Case 100, 110, 120
-					words_CounterPics = 0
-					For wordsCounter = 1 To recCount
-						words_CounterPics = words_CounterPics + 1
-						Select Case words_CounterPics
+					pictureInRow = 0
+					For pictureIndex = 1 To recCount
+						pictureInRow = pictureInRow + 1
+						Select Case pictureInRow
 							Case 1
 								.BeforeTab = 0
 								.AfterLF = 0
 							Case Else
 								.BeforeTab = 1
 								.AfterLF = 1
-								words_CounterPics = 0
+								pictureInRow = 0
 						End Select
 						'要指定最后图片的AfertLf标记值等于1
-						If wordsCounter = recCount Then .AfterLF = 1
-						.WmfName = fileSpec(wordsCounter)
+						If pictureIndex = recCount Then .AfterLF = 1
+						.WmfName = fileSpec(pictureIndex)
 						InsertPicture(mCurrentWmfStruct)
 						
 						' The text ruler is applied again after every picture, so the separators
@@ -90,16 +90,16 @@ Partial Module ReportPrinter
                         ' A page break is considered only at the end of a row, never after the
                         ' last picture. PrintReport runs when adding one more row height to the
                         ' used height would pass MaxCount.
-                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
+                        If .AfterLF = 1 And Not pictureIndex >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
                             PrintReport(mCurrentWmfStruct)
                         End If
-					Next wordsCounter
+					Next pictureIndex
 					
 				Case 101, 111, 121
-					words_CounterPics = 0
-					For wordsCounter = 1 To recCount
-						words_CounterPics = words_CounterPics + 1
-						Select Case words_CounterPics
+					pictureInRow = 0
+					For pictureIndex = 1 To recCount
+						pictureInRow = pictureInRow + 1
+						Select Case pictureInRow
 							Case 1
 								.BeforeTab = 0
 								.AfterLF = 0
@@ -109,23 +109,23 @@ Partial Module ReportPrinter
 							Case Else
 								.BeforeTab = 1
 								.AfterLF = 1
-								words_CounterPics = 0
+								pictureInRow = 0
 						End Select
-						If wordsCounter = recCount Then .AfterLF = 1
-						.WmfName = fileSpec(wordsCounter)
+						If pictureIndex = recCount Then .AfterLF = 1
+						.WmfName = fileSpec(pictureIndex)
 						InsertPicture(mCurrentWmfStruct)
 						
 						ApplyTabsToSelection(SectionStyle(textPosition), mCurrentWmfStruct)
-                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
+                        If .AfterLF = 1 And Not pictureIndex >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
                             PrintReport(mCurrentWmfStruct)
                         End If
 
-					Next wordsCounter
+					Next pictureIndex
 				Case 102, 112, 122
-					words_CounterPics = 0
-					For wordsCounter = 1 To recCount
-						words_CounterPics = words_CounterPics + 1
-						Select Case words_CounterPics
+					pictureInRow = 0
+					For pictureIndex = 1 To recCount
+						pictureInRow = pictureInRow + 1
+						Select Case pictureInRow
 							Case 1
 								.BeforeTab = 0
 								.AfterLF = 0
@@ -135,23 +135,23 @@ Partial Module ReportPrinter
 							Case Else
 								.BeforeTab = 1
 								.AfterLF = 1
-								words_CounterPics = 0
+								pictureInRow = 0
 						End Select
-						If wordsCounter = recCount Then .AfterLF = 1
-						.WmfName = fileSpec(wordsCounter)
+						If pictureIndex = recCount Then .AfterLF = 1
+						.WmfName = fileSpec(pictureIndex)
 						InsertPicture(mCurrentWmfStruct)
 						
 						ApplyTabsToSelection(SectionStyle(textPosition), mCurrentWmfStruct)
-                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
+                        If .AfterLF = 1 And Not pictureIndex >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
                             PrintReport(mCurrentWmfStruct)
                         End If
 
-					Next wordsCounter
+					Next pictureIndex
 				Case 103, 113, 123
-					words_CounterPics = 0
-					For wordsCounter = 1 To recCount
-						words_CounterPics = words_CounterPics + 1
-						Select Case words_CounterPics
+					pictureInRow = 0
+					For pictureIndex = 1 To recCount
+						pictureInRow = pictureInRow + 1
+						Select Case pictureInRow
 							Case 1
 								.BeforeTab = 0
 								.AfterLF = 0
@@ -161,23 +161,23 @@ Partial Module ReportPrinter
 							Case Else
 								.BeforeTab = 1
 								.AfterLF = 1
-								words_CounterPics = 0
+								pictureInRow = 0
 						End Select
-						If wordsCounter = recCount Then .AfterLF = 1
-						.WmfName = fileSpec(wordsCounter)
+						If pictureIndex = recCount Then .AfterLF = 1
+						.WmfName = fileSpec(pictureIndex)
 						InsertPicture(mCurrentWmfStruct)
 						
 						ApplyTabsToSelection(SectionStyle(textPosition), mCurrentWmfStruct)
-                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
+                        If .AfterLF = 1 And Not pictureIndex >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
                             PrintReport(mCurrentWmfStruct)
                         End If
 
-					Next wordsCounter
+					Next pictureIndex
 				Case 104, 114, 124
-					words_CounterPics = 0
-					For wordsCounter = 1 To recCount
-						words_CounterPics = words_CounterPics + 1
-						Select Case words_CounterPics
+					pictureInRow = 0
+					For pictureIndex = 1 To recCount
+						pictureInRow = pictureInRow + 1
+						Select Case pictureInRow
 							Case 1
 								.BeforeTab = 0
 								.AfterLF = 0
@@ -187,23 +187,23 @@ Partial Module ReportPrinter
 							Case Else
 								.BeforeTab = 1
 								.AfterLF = 1
-								words_CounterPics = 0
+								pictureInRow = 0
 						End Select
-						If wordsCounter = recCount Then .AfterLF = 1
-						.WmfName = fileSpec(wordsCounter)
+						If pictureIndex = recCount Then .AfterLF = 1
+						.WmfName = fileSpec(pictureIndex)
 						InsertPicture(mCurrentWmfStruct)
 						
 						ApplyTabsToSelection(SectionStyle(textPosition), mCurrentWmfStruct)
-                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
+                        If .AfterLF = 1 And Not pictureIndex >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
                             PrintReport(mCurrentWmfStruct)
                         End If
 
-					Next wordsCounter
+					Next pictureIndex
 				Case 105, 115, 125
-					words_CounterPics = 0
-					For wordsCounter = 1 To recCount
-						words_CounterPics = words_CounterPics + 1
-						Select Case words_CounterPics
+					pictureInRow = 0
+					For pictureIndex = 1 To recCount
+						pictureInRow = pictureInRow + 1
+						Select Case pictureInRow
 							Case 1
 								.BeforeTab = 0
 								.AfterLF = 0
@@ -213,23 +213,23 @@ Partial Module ReportPrinter
 							Case Else
 								.BeforeTab = 1
 								.AfterLF = 1
-								words_CounterPics = 0
+								pictureInRow = 0
 						End Select
-						If wordsCounter = recCount Then .AfterLF = 1
-						.WmfName = fileSpec(wordsCounter)
+						If pictureIndex = recCount Then .AfterLF = 1
+						.WmfName = fileSpec(pictureIndex)
 						InsertPicture(mCurrentWmfStruct)
 						
 						ApplyTabsToSelection(SectionStyle(textPosition), mCurrentWmfStruct)
-                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
+                        If .AfterLF = 1 And Not pictureIndex >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
                             PrintReport(mCurrentWmfStruct)
                         End If
 
-					Next wordsCounter
+					Next pictureIndex
 				Case 106, 116, 126
-					words_CounterPics = 0
-					For wordsCounter = 1 To recCount
-						words_CounterPics = words_CounterPics + 1
-						Select Case words_CounterPics
+					pictureInRow = 0
+					For pictureIndex = 1 To recCount
+						pictureInRow = pictureInRow + 1
+						Select Case pictureInRow
 							Case 1
 								.BeforeTab = 0
 								.AfterLF = 0
@@ -239,23 +239,23 @@ Partial Module ReportPrinter
 							Case Else
 								.BeforeTab = 1
 								.AfterLF = 1
-								words_CounterPics = 0
+								pictureInRow = 0
 						End Select
-						If wordsCounter = recCount Then .AfterLF = 1
-						.WmfName = fileSpec(wordsCounter)
+						If pictureIndex = recCount Then .AfterLF = 1
+						.WmfName = fileSpec(pictureIndex)
 						InsertPicture(mCurrentWmfStruct)
 						
 						ApplyTabsToSelection(SectionStyle(textPosition), mCurrentWmfStruct)
-                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
+                        If .AfterLF = 1 And Not pictureIndex >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
                             PrintReport(mCurrentWmfStruct)
                         End If
 
-					Next wordsCounter
+					Next pictureIndex
 				Case 107, 117, 127
-					words_CounterPics = 0
-					For wordsCounter = 1 To recCount
-						words_CounterPics = words_CounterPics + 1
-						Select Case words_CounterPics
+					pictureInRow = 0
+					For pictureIndex = 1 To recCount
+						pictureInRow = pictureInRow + 1
+						Select Case pictureInRow
 							Case 1
 								.BeforeTab = 0
 								.AfterLF = 0
@@ -265,23 +265,23 @@ Partial Module ReportPrinter
 							Case Else
 								.BeforeTab = 1
 								.AfterLF = 1
-								words_CounterPics = 0
+								pictureInRow = 0
 						End Select
-						If wordsCounter = recCount Then .AfterLF = 1
-						.WmfName = fileSpec(wordsCounter)
+						If pictureIndex = recCount Then .AfterLF = 1
+						.WmfName = fileSpec(pictureIndex)
 						InsertPicture(mCurrentWmfStruct)
 						
 						ApplyTabsToSelection(SectionStyle(textPosition), mCurrentWmfStruct)
-                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
+                        If .AfterLF = 1 And Not pictureIndex >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
                             PrintReport(mCurrentWmfStruct)
                         End If
 
-					Next wordsCounter
+					Next pictureIndex
 				Case 108, 118, 128
-					words_CounterPics = 0
-					For wordsCounter = 1 To recCount
-						words_CounterPics = words_CounterPics + 1
-						Select Case words_CounterPics
+					pictureInRow = 0
+					For pictureIndex = 1 To recCount
+						pictureInRow = pictureInRow + 1
+						Select Case pictureInRow
 							Case 1
 								.BeforeTab = 0
 								.AfterLF = 0
@@ -291,23 +291,23 @@ Partial Module ReportPrinter
 							Case Else
 								.BeforeTab = 1
 								.AfterLF = 1
-								words_CounterPics = 0
+								pictureInRow = 0
 						End Select
-						If wordsCounter = recCount Then .AfterLF = 1
-						.WmfName = fileSpec(wordsCounter)
+						If pictureIndex = recCount Then .AfterLF = 1
+						.WmfName = fileSpec(pictureIndex)
 						InsertPicture(mCurrentWmfStruct)
 						
 						ApplyTabsToSelection(SectionStyle(textPosition), mCurrentWmfStruct)
-                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
+                        If .AfterLF = 1 And Not pictureIndex >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
                             PrintReport(mCurrentWmfStruct)
                         End If
 
-					Next wordsCounter
+					Next pictureIndex
 				Case 109, 119, 129
-					words_CounterPics = 0
-					For wordsCounter = 1 To recCount
-						words_CounterPics = words_CounterPics + 1
-						Select Case words_CounterPics
+					pictureInRow = 0
+					For pictureIndex = 1 To recCount
+						pictureInRow = pictureInRow + 1
+						Select Case pictureInRow
 							Case 1
 								.BeforeTab = 0
 								.AfterLF = 0
@@ -317,33 +317,33 @@ Partial Module ReportPrinter
 							Case Else
 								.BeforeTab = 1
 								.AfterLF = 1
-								words_CounterPics = 0
+								pictureInRow = 0
 						End Select
-						If wordsCounter = recCount Then .AfterLF = 1
-						.WmfName = fileSpec(wordsCounter)
+						If pictureIndex = recCount Then .AfterLF = 1
+						.WmfName = fileSpec(pictureIndex)
 						InsertPicture(mCurrentWmfStruct)
 						
 						ApplyTabsToSelection(SectionStyle(textPosition), mCurrentWmfStruct)
-                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
+                        If .AfterLF = 1 And Not pictureIndex >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
                             PrintReport(mCurrentWmfStruct)
                         End If
 
-					Next wordsCounter
+					Next pictureIndex
 				' Any other code puts one picture per row with a break after each, so the
 				' page-break check runs after every picture but the last.
 				Case Else
 					.BeforeTab = 0
 					.AfterLF = 1
-					For wordsCounter = 1 To recCount
-						.WmfName = fileSpec(wordsCounter)
+					For pictureIndex = 1 To recCount
+						.WmfName = fileSpec(pictureIndex)
 						InsertPicture(mCurrentWmfStruct)
 						
 						ApplyTabsToSelection(SectionStyle(textPosition), mCurrentWmfStruct)
-                        If .AfterLF = 1 And Not wordsCounter >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
+                        If .AfterLF = 1 And Not pictureIndex >= recCount AndAlso Tolerances.PageLayout.LineCount + Tolerances.PageLayout.ColumnCount > ReportSettings.LayoutSettings.MaxCount Then
                             PrintReport(mCurrentWmfStruct)
                         End If
 
-					Next wordsCounter
+					Next pictureIndex
 			End Select
 		End With
 		
