@@ -14,7 +14,7 @@ Partial Module CurveFit
         Public Total As CFCellStatsType
         Public Difference As CFCellStatsType
         ' The report steps name the periods' statistics Stats, Items, Levels and Values; the
-        ' reading step (BuildReport2) fills them as Periods: one array.
+        ' reading step (ReadData) fills them as Periods: one array.
         Public Property Stats As CFCellStatsType()
             Get
                 Return Periods

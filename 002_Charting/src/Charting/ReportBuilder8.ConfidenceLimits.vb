@@ -1,6 +1,6 @@
 Namespace Charting
     Partial Friend NotInheritable Class ReportBuilder8
-        Private Sub BuildTitleSection()
+        Private Sub WriteConfidenceLimits()
             ElementType.FirstSectionTitle = 1
             ' The line spacing depends on whether notes will follow.
             ReportSettings.LayoutSettings.LineSpacing = If(_footnoteFlag <> 0, 19, 8)

@@ -1,7 +1,7 @@
 Namespace Charting
 Partial Friend NotInheritable Class ReportBuilder8
 
-    Private Sub BuildSectionLayout()
+    Private Sub WriteGroupTable()
         ElementType.FirstSectionTitle = 1
         ' The title font is 27 when footnotes are enabled and 18 otherwise.
         ReportSettings.LayoutSettings.TitleFontSize = If(_footnoteFlag = 0, 18, 27)

@@ -1,6 +1,6 @@
 Namespace Charting
     Partial Friend NotInheritable Class ReportBuilder8
-        Private Sub WriteReport()
+        Private Sub WriteIntervalTable()
 
             ElementType.FirstSectionTitle = 1
             ' Rows are spaced wider when footnotes are on, 20 rather than 8.

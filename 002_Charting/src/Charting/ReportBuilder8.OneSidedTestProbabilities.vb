@@ -1,7 +1,7 @@
 Namespace Charting
     Partial Friend NotInheritable Class ReportBuilder8
 
-        Private Sub ConfigureRuler()
+        Private Sub WriteOneSidedTestProbabilities()
             ElementType.FirstSectionTitle = 1
             ' The footnote flag also widens the layout from 7 to 13 columns.
             ReportSettings.LayoutSettings.ColumnCount = If(_footnoteFlag <> 0, 13, 7)

@@ -2,7 +2,7 @@ Namespace Charting
 Partial Friend NotInheritable Class ReportBuilder8
     Private FormatArgs As Object()
 
-    Private Sub BuildReport4()
+    Private Sub WriteOneSidedTestStatistics()
         ElementType.FirstSectionTitle = 1
         With ReportSettings.LayoutSettings
             .TitleFormat = If(_footnoteFlag <> 0, 17, 7)

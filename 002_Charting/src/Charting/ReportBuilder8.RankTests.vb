@@ -3,7 +3,7 @@ NotInheritable Partial Friend Class ReportBuilder8
 
 
     'Print the Right-Hand Column Main Results
-    Private Sub BuildReport3()
+    Private Sub WriteRankTests()
         ElementType.FirstSectionTitle = 1
         With ReportSettings.LayoutSettings
             ' Width is 16 when a footnote is expected, else 6.

@@ -4,7 +4,7 @@ Option Explicit On
 Namespace Charting
 Partial Friend NotInheritable Class ReportBuilder8
 
-    Private Sub BuildReport()
+    Private Sub WriteRatioLimits()
         ElementType.FirstSectionTitle = 1
         ReportSettings.LayoutSettings.Indent = If(_footnoteFlag <> 0, 25, 8)
         ElementType.TitleRuler = _rulers(1)

@@ -1,7 +1,7 @@
 Namespace Charting
     Partial Friend NotInheritable Class ReportBuilder8
 
-        Private Sub BuildReport2()
+        Private Sub ReadData()
 
             RichTextHelper.AppendNote(Panel.RichTextBox_Notes, StringTable2.GetText(871885))
 

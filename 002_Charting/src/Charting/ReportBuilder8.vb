@@ -180,35 +180,35 @@ Partial Friend NotInheritable Class ReportBuilder8
         Tags = Records
         Panel = Frm
         ReDim _rulers(8)
-        ' BuildReport2 reads the rows into the two sequences and computes the intervals every
+        ' ReadData reads the rows into the two sequences and computes the intervals every
         ' table and plot prints, so it runs first; a message it leaves in Subtitle ends the run.
         ReDim Cells(2)
         ReDim Cells(1).Periods(2)
         ReDim Cells(2).Periods(2)
-        BuildReport2()
+        ReadData()
         If Subtitle <> "" Then
             RichTextHelper.AppendNote(Panel.RichTextBox_Notes, Subtitle)
             Exit Sub
         End If
-        ' The rank tests BuildReport3 prints (FirstTest, SecondTest) take the shifted differences
-        ' BuildReport2 leaves in Matrix and Counts: rows 1 and 2 against the upper margin, rows 3
+        ' The rank tests WriteRankTests prints (FirstTest, SecondTest) take the shifted differences
+        ' ReadData leaves in Matrix and Counts: rows 1 and 2 against the upper margin, rows 3
         ' and 4 against the lower one.
         BootstrapLimits.InitializeMannWhitney(FirstTest)
         BootstrapLimits.InitializeMannWhitney(SecondTest)
         BootstrapLimits.KolmogorovSmirnovTest(1, 2, Matrix, Counts, FirstTest)
         BootstrapLimits.KolmogorovSmirnovTest(3, 4, Matrix, Counts, SecondTest)
-        ConfigureRuler()
-        BuildReport()
-        BuildTitleSection()
-        BuildReport4()
-        BuildReport3()
-        BuildSectionLayout()
+        WriteOneSidedTestProbabilities()
+        WriteRatioLimits()
+        WriteConfidenceLimits()
+        WriteOneSidedTestStatistics()
+        WriteRankTests()
+        WriteGroupTable()
         BuildScatterPlot()
         BuildProbPlot()
         BuildCoordinatePlot()
         BuildSumDiffPlot()
         BuildPlotForms()
-        WriteReport()
+        WriteIntervalTable()
     End Sub
 End Class
 End Namespace
