@@ -6,8 +6,8 @@ Partial Module ReportWriter3
     '   Computes the confidence interval of the ratio of the two proportions
     Public Sub ComputeProfileInterval(ByRef RENLEVO_Beta As StatTypes.P2ScoreType, PanelFrm As BRAVATRO.PanelFrm)
 
-        Dim AIF0 As Double
-        Dim AIF1 As Double
+        Dim BestX As Double
+        Dim BestScore As Double
         Dim Flag As Integer
         Dim i As Integer
         Dim DeltaT As Double
@@ -173,26 +173,26 @@ BBLab1:
                         V3 = V1
                         V4 = V2
                 End Select
-                ' AIF0 receives the location of the best point and AIF1 the largest RSum found for
+                ' BestX receives the location of the best point and BestScore the largest RSum found for
                 ' this R over [V3, V4].
-                MinimizeByBrent(R, RENLEVO_Beta, V3, V4, AIF0, AIF1)
+                MinimizeByBrent(R, RENLEVO_Beta, V3, V4, BestX, BestScore)
 
                 Count = Count + 1
                 V(Count) = R
-                R2(Count) = AIF1
+                R2(Count) = BestScore
 
                 'Compare AlphaUsed to alpha, if AlphaUsed is within 0.00000001 of zero
 
-                If AIF1 < 0.00000001 Then
+                If BestScore < 0.00000001 Then
                     If First = 1 Then
                         X2 = R
                     End If
 
-                ElseIf AIF1 <= RENLEVO_Beta.Alpha Then
-                    If AIF1 > MaxR Then
+                ElseIf BestScore <= RENLEVO_Beta.Alpha Then
+                    If BestScore > MaxR Then
                         First = 1
                         MaxR1 = R
-                        MaxR = AIF1
+                        MaxR = BestScore
                         RENLEVO_Beta.Ratio = R
                         RENLEVO_Beta.RSum = MaxR
                     End If
@@ -288,11 +288,11 @@ BBLab1:
 
     'Computes the bootstrap distributions of the difference, log odds ratio and log ratio
     Public Sub ComputeLogOddsTables(ByRef RENLEVO_Beta As Statistics.AnalysisInput, _
-                                    ByRef AIF As Network.BootType, _
+                                    ByRef Boot As Network.BootType, _
                                     ByRef PanelFrm As BRAVATRO.PanelFrm)
 
         ' Each array is sized Nb + 1 and filled from index 1.
-        ReDim AIF.P2B.D.X(AIF.Nb), AIF.P2B.O.X(AIF.Nb), AIF.P2B.r.X(AIF.Nb)
+        ReDim Boot.P2B.D.X(Boot.Nb), Boot.P2B.O.X(Boot.Nb), Boot.P2B.r.X(Boot.Nb)
 
         Dim Ma As Integer
         Dim MarginalS1() As Integer
@@ -302,8 +302,8 @@ BBLab1:
         Dim TL As Integer = CInt(Int(RENLEVO_Beta.Successes2) + Int(RENLEVO_Beta.Failures2))
 
         'generate the bootstrap counts
-        Call GenerateBinomialSamples(TN, RENLEVO_Beta.P1, AIF.Nb, MarginalS1)
-        Call GenerateBinomialSamples(TL, RENLEVO_Beta.P2, AIF.Nb, MarginalS2)
+        Call GenerateBinomialSamples(TN, RENLEVO_Beta.P1, Boot.Nb, MarginalS1)
+        Call GenerateBinomialSamples(TL, RENLEVO_Beta.P2, Boot.Nb, MarginalS2)
 
         Dim Prop1 As Double
         Dim Prop2 As Double
@@ -313,7 +313,7 @@ BBLab1:
         Dim F2 As Double
 
         'calculate statistics
-        For Ma = 1 To AIF.Nb
+        For Ma = 1 To Boot.Nb
             If Ma Mod 100 = 0 Then
                 RichTextHelper.AppendNote(PanelFrm.RichTextBox_Notes, StringTable2.GetText(834732) & Ma)
                 If Ma Mod 500 = 0 Then AppHelpers.Tick()
@@ -344,7 +344,7 @@ BBLab1:
             Prop2 = S2 / (S2 + F2)
             ' The difference is taken before the 0.5 fallback, so it reflects only the chosen
             ' correction.
-            AIF.P2B.D.X(Ma) = Prop1 - Prop2
+            Boot.P2B.D.X(Ma) = Prop1 - Prop2
             ' If a cell is still zero (no correction chosen, or an adjustment of 0), all four
             ' cells get 0.5 so both logs stay finite. For example, S1 = 0 and F1 = 10 give Prop1 =
             ' 0.5 / 11.
@@ -357,8 +357,8 @@ BBLab1:
 
             Prop1 = S1 / (S1 + F1)
             Prop2 = S2 / (S2 + F2)
-            AIF.P2B.O.X(Ma) = Math.Log(Prop1 * (1 - Prop2) / Prop2 / (1 - Prop1))
-            AIF.P2B.r.X(Ma) = Math.Log(Prop1 / Prop2)
+            Boot.P2B.O.X(Ma) = Math.Log(Prop1 * (1 - Prop2) / Prop2 / (1 - Prop1))
+            Boot.P2B.r.X(Ma) = Math.Log(Prop1 / Prop2)
 
         Next Ma
 
@@ -368,30 +368,30 @@ BBLab1:
 
         ' The difference is bounded by -1 and 1, while the two log scales are left effectively
         ' unbounded.
-        AIF.P2B.D.Min = -1
-        AIF.P2B.D.Max = 1
-        AIF.P2B.O.Min = -1.7E+308
-        AIF.P2B.O.Max = Math.Abs(-1.7E+308)
-        AIF.P2B.r.Min = -1.7E+308
-        AIF.P2B.r.Max = Math.Abs(-1.7E+308)
+        Boot.P2B.D.Min = -1
+        Boot.P2B.D.Max = 1
+        Boot.P2B.O.Min = -1.7E+308
+        Boot.P2B.O.Max = Math.Abs(-1.7E+308)
+        Boot.P2B.r.Min = -1.7E+308
+        Boot.P2B.r.Max = Math.Abs(-1.7E+308)
 
         ' A log of a non-positive estimate is undefined, so the odds value falls back to 0. The
         ' ratio value is left as it was.
         If RENLEVO_Beta.Estimate.OddsRatio > 0.0# Then
-            AIF.P2B.O.Value = Math.Log(RENLEVO_Beta.Estimate.OddsRatio)
+            Boot.P2B.O.Value = Math.Log(RENLEVO_Beta.Estimate.OddsRatio)
         Else
-            AIF.P2B.O.Value = 0.0#
+            Boot.P2B.O.Value = 0.0#
         End If
 
         If RENLEVO_Beta.Estimate.Ratio > 0.0# Then
-            AIF.P2B.r.Value = Math.Log(RENLEVO_Beta.Estimate.Ratio)
+            Boot.P2B.r.Value = Math.Log(RENLEVO_Beta.Estimate.Ratio)
         End If
 
-        AIF.P2B.D.Value = RENLEVO_Beta.P1 - RENLEVO_Beta.P2
+        Boot.P2B.D.Value = RENLEVO_Beta.P1 - RENLEVO_Beta.P2
 
-        Call BootstrapRegression.ComputeBootstrapLimits(AIF.Nb, AIF.NAlphas, AIF.Percentiles, AIF.CL_Type, AIF.Alpha, AIF.P2B.D)
-        Call BootstrapRegression.ComputeBootstrapLimits(AIF.Nb, AIF.NAlphas, AIF.Percentiles, AIF.CL_Type, AIF.Alpha, AIF.P2B.O)
-        Call BootstrapRegression.ComputeBootstrapLimits(AIF.Nb, AIF.NAlphas, AIF.Percentiles, AIF.CL_Type, AIF.Alpha, AIF.P2B.r)
+        Call BootstrapRegression.ComputeBootstrapLimits(Boot.Nb, Boot.NAlphas, Boot.Percentiles, Boot.CL_Type, Boot.Alpha, Boot.P2B.D)
+        Call BootstrapRegression.ComputeBootstrapLimits(Boot.Nb, Boot.NAlphas, Boot.Percentiles, Boot.CL_Type, Boot.Alpha, Boot.P2B.O)
+        Call BootstrapRegression.ComputeBootstrapLimits(Boot.Nb, Boot.NAlphas, Boot.Percentiles, Boot.CL_Type, Boot.Alpha, Boot.P2B.r)
 
     End Sub
 #End Region
