@@ -12,9 +12,9 @@ Namespace Charting
         Public Sub FillResult(ByRef m As Integer, ByRef dat As Statistics.AnalysisInput, ByRef B As Network.BootType, ByRef He As PlotData.HeType)
 
             ' Holds a limit row built from separate fields in cases 10, 66, 69, 72 and 79. Only
-            ' one Case runs per call, so ije is filled at most once, and only case 10 assigns its
+            ' one Case runs per call, so limitRow is filled at most once, and only case 10 assigns its
             ' SE.
-            Dim ije As EquivalenceTests.ConLimType
+            Dim limitRow As EquivalenceTests.ConLimType
 
             ' ID stays 0 here and goes unchanged to every limit-row writer.
             Dim ID As Integer = 0
@@ -86,13 +86,13 @@ Namespace Charting
                     Else
                         ' Only the first bootstrap limits, at index 1, are used. This is the only
                         ' branch here that also fills SE.
-                        ije.Value = B.P2B.D.Value
-                        ije.SE = B.P2B.D.S
-                        ije.Lower = B.P2B.D.LCL(1)
-                        ije.Upper = B.P2B.D.UCL(1)
+                        limitRow.Value = B.P2B.D.Value
+                        limitRow.SE = B.P2B.D.S
+                        limitRow.Lower = B.P2B.D.LCL(1)
+                        limitRow.Upper = B.P2B.D.UCL(1)
 
                         LoadStageSettings(0, 1, dat, B, He)
-                        Call WriteLimitRow(StringTable2.GetText(668189), ije, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, ID, He)
+                        Call WriteLimitRow(StringTable2.GetText(668189), limitRow, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, ID, He)
                     End If
 
                     'HEARTANALYSISCHANGE
@@ -130,18 +130,18 @@ Namespace Charting
                     ' HeartStdDev are zero. DiMSD is written as the value in both branches. And
                     ' does not short-circuit, so both fields are read every time.
                     If dat.HeartStdDev.Value = 0 And dat.HeartStdDev.Sig = 0 Then
-                        ije.Value = dat.HeartStats.DiMSD
-                        ije.Lower = -1.7E+308
-                        ije.Upper = -1.7E+308
+                        limitRow.Value = dat.HeartStats.DiMSD
+                        limitRow.Lower = -1.7E+308
+                        limitRow.Upper = -1.7E+308
                     Else
-                        ije.Value = dat.HeartStats.DiMSD
-                        ije.Lower = dat.HeartStats.DiMSDLCL
-                        ije.Upper = dat.HeartStats.DiMSDUCL
+                        limitRow.Value = dat.HeartStats.DiMSD
+                        limitRow.Lower = dat.HeartStats.DiMSDLCL
+                        limitRow.Upper = dat.HeartStats.DiMSDUCL
                     End If
 
                     ' This row carries the same bootstrap, exact and p-value fields as the other
-                    ' change rows; only the limits come from ije.
-                    Call WriteLimitRowByIndex(StringTable2.GetText(670122), ije, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
+                    ' change rows; only the limits come from limitRow.
+                    Call WriteLimitRowByIndex(StringTable2.GetText(670122), limitRow, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
 
                 Case 67
                     LoadStageSettings(1, 1, dat, B, He)
@@ -174,19 +174,19 @@ Namespace Charting
                         ' the marker instead. Arguments above about 709.78 overflow to infinity,
                         ' and an infinite value compares equal to an infinite limit.
                         If Math.Exp(B.P2B.r.Value) >= Math.Exp(B.P2B.r.LCL(1)) And Math.Exp(B.P2B.r.Value) <= Math.Exp(B.P2B.r.UCL(1)) Then
-                            ije.Value = Math.Exp(B.P2B.r.Value)
-                            ije.Lower = Math.Exp(B.P2B.r.LCL(1))
-                            ije.Upper = Math.Exp(B.P2B.r.UCL(1))
+                            limitRow.Value = Math.Exp(B.P2B.r.Value)
+                            limitRow.Lower = Math.Exp(B.P2B.r.LCL(1))
+                            limitRow.Upper = Math.Exp(B.P2B.r.UCL(1))
                         Else
                             ' The value and both limits take the same -1.7E+308 marker that case
                             ' 66 puts in its limits, so the row is still written with the marker
                             ' in place of every number.
-                            ije.Value = -1.7E+308
-                            ije.Lower = -1.7E+308
-                            ije.Upper = -1.7E+308
+                            limitRow.Value = -1.7E+308
+                            limitRow.Lower = -1.7E+308
+                            limitRow.Upper = -1.7E+308
                         End If
 
-                        Call WriteLimitRowByIndex(StringTable2.GetText(668189), ije, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
+                        Call WriteLimitRowByIndex(StringTable2.GetText(668189), limitRow, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
 
                     End If
 
@@ -205,11 +205,11 @@ Namespace Charting
 
                     ' The slope limits come straight from HeartStats, with no zero test like the
                     ' one in case 66.
-                    ije.Value = dat.HeartStats.SlopeMSD
-                    ije.Lower = dat.HeartStats.SlopeMSDLCL
-                    ije.Upper = dat.HeartStats.SlopeMSDUCL
+                    limitRow.Value = dat.HeartStats.SlopeMSD
+                    limitRow.Lower = dat.HeartStats.SlopeMSDLCL
+                    limitRow.Upper = dat.HeartStats.SlopeMSDUCL
 
-                    Call WriteLimitRowByIndex(StringTable2.GetText(670950), ije, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
+                    Call WriteLimitRowByIndex(StringTable2.GetText(670950), limitRow, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
 
                 Case 73
                     LoadStageSettings(2, 1, dat, B, He)
@@ -249,11 +249,11 @@ Namespace Charting
                         ' The bootstrap value and its first limits are back-transformed with no
                         ' range test. For example, O.Value 0.693 writes about 2.0, and limits 0
                         ' and 1.386 write 1.0 and 4.0.
-                        ije.Value = Math.Exp(B.P2B.O.Value)
-                        ije.Lower = Math.Exp(B.P2B.O.LCL(1))
-                        ije.Upper = Math.Exp(B.P2B.O.UCL(1))
+                        limitRow.Value = Math.Exp(B.P2B.O.Value)
+                        limitRow.Lower = Math.Exp(B.P2B.O.LCL(1))
+                        limitRow.Upper = Math.Exp(B.P2B.O.UCL(1))
 
-                        Call WriteLimitRowByIndex(StringTable2.GetText(668189), ije, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
+                        Call WriteLimitRowByIndex(StringTable2.GetText(668189), limitRow, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
                     End If
 
 
