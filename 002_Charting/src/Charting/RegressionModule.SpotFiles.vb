@@ -62,7 +62,7 @@ Partial Module RegressionModule
     ''' </summary>
     Public Sub ReadSpotFiles(ByRef ab As TestResultTypes.DataSourceItem, ByRef AL As TestResultTypes.AnalysisState, ByRef Spots() As MicroarrayFiles.SpotRecord)
         Dim Case1 As Int32, ib As Int32, Jt As Int32
-        Dim Mfjo(0) As MicroarrayFiles.MAFileType
+        Dim arrayFile(0) As MicroarrayFiles.MAFileType
         ab.Factors(1).Var.InternalType = BRAVATRO.Enums._InternalType.Text
         Dim MissingPattern As Boolean, No As Int32, LastRow As Int32, Ir As Int32
         Dim JJ() As Double
@@ -77,17 +77,17 @@ Partial Module RegressionModule
         For Ir = 1 To LastRow
             If ConditionChecker.TryAdvance(Ir) Then
                 ab.Factors(1).Var.Row = Ir
-                With Mfjo(0)
+                With arrayFile(0)
                     .FileIn = ExportHelpers.GetRowValue(ab.Factors(1).Var)
                 End With
-                If Len(Mfjo(0).FileIn) > 0 Then
-                    If FileHelpers.OpenInputFile(Mfjo(0).FileIn) <> 0 Then
-                        Call SpotProcessing.LoadFileRecord(Mfjo(0), Case1)
-                        Call SpotProcessing.ProcessRecord(Mfjo(0))
+                If Len(arrayFile(0).FileIn) > 0 Then
+                    If FileHelpers.OpenInputFile(arrayFile(0).FileIn) <> 0 Then
+                        Call SpotProcessing.LoadFileRecord(arrayFile(0), Case1)
+                        Call SpotProcessing.ProcessRecord(arrayFile(0))
                         MissingPattern = False
                         For Jt = 1 To ab.SelectedCount
                             ib = ab.FindPattern(Jt)
-                            JJ(Jt) = Mfjo(0).Spot(ib).X(0)
+                            JJ(Jt) = arrayFile(0).Spot(ib).X(0)
                             ' -1.7E+308 marks a missing value. One missing selected spot drops the
                             ' whole row, so every kept record has all SelectedCount values.
                             If JJ(Jt) = -1.7E+308 Then
@@ -99,7 +99,7 @@ Partial Module RegressionModule
                             No += 1
                             With Spots(No)
                                 .obsIndex = Ir
-                                .FileName = Mfjo(0).FileIn
+                                .FileName = arrayFile(0).FileIn
                                 ' JJ is reused for the next file, so the values are copied into a
                                 ' fresh array for each record.
                                 ReDim .predictedSums(ab.SelectedCount)
