@@ -4,7 +4,7 @@ Partial Module ReportWriter3
     ''' Writes the heading table for design 0, 1 or 2 only while that design's flag is still 0; any
     ''' other DesignN writes nothing.
     ''' </summary>
-    Public Sub LoadStageSettings(ByVal DesignN As Integer, ByVal TableNumber As Integer, ByRef Params As Statistics.AnalysisInput, ByRef BootData As Network.BootType, ByRef TX As PlotData.HeType)
+    Public Sub WriteDesignHeading(ByVal DesignN As Integer, ByVal TableNumber As Integer, ByRef Params As Statistics.AnalysisInput, ByRef BootData As Network.BootType, ByRef TX As PlotData.HeType)
 
         Dim SkipBoot As Integer = 0
         Dim BName001, BName002, Hdr1 As String

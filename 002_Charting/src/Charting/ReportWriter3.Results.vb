@@ -5,7 +5,7 @@ Namespace Charting
 
         ''' <summary>
         ''' Writes one report section chosen by m. Each option first prepares the section, with
-        ''' LoadStageSettings for limit rows and BuildStatusReport for summary rows, and then writes
+        ''' WriteDesignHeading for limit rows and BuildStatusReport for summary rows, and then writes
         ''' its row, so the setup call has to stay ahead of the write. An m with no Case, such as 17
         ''' or 26, only sets FirstSectionTitle. He is ByRef, so that assignment reaches the caller.
         ''' </summary>
@@ -21,7 +21,7 @@ Namespace Charting
             ' This is set before the Select, so it is 1 even when m matches no option.
             He.FirstSectionTitle = 1
 
-            ' Limit-row options call LoadStageSettings with first argument 0 for means (1 to 10),
+            ' Limit-row options call WriteDesignHeading with first argument 0 for means (1 to 10),
             ' 1 for change (61 to 69) and 2 for slope (70 to 79). Summary options pass the same 0,
             ' 1 or 2 as the first argument of BuildStatusReport and the third of FormatRow. The
             ' case labels are not contiguous, and a repeated label would never run, because the
@@ -30,39 +30,39 @@ Namespace Charting
 
                 'HEARTANALYSISMEAN
                 Case 7
-                    LoadStageSettings(0, 1, dat, B, He)
+                    WriteDesignHeading(0, 1, dat, B, He)
                     ' Every mean row passes the same HeartMeanMSDBoot, HeartMeanMSDExact and
                     ' HeartMeanMSDBootExact fields. Only the title and the main limits differ
                     ' between options 1 to 9.
                     Call WriteLimitRow(StringTable2.GetText(668072), dat.HeartMeanMSD, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, ID, He)
 
                 Case 6
-                    LoadStageSettings(0, 1, dat, B, He)
+                    WriteDesignHeading(0, 1, dat, B, He)
                     Call WriteLimitRow(StringTable2.GetText(1088408), dat.HeartMeanHR, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, ID, He)
 
                 Case 1
                     ' Case 1 is the only mean option that passes 0 as the second argument.
-                    LoadStageSettings(0, 0, dat, B, He)
+                    WriteDesignHeading(0, 0, dat, B, He)
                     Call WriteLimitRow(StringTable2.GetText(572474), dat.HeartMeanConv, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, ID, He)
 
                 Case 2
-                    LoadStageSettings(0, 1, dat, B, He)
+                    WriteDesignHeading(0, 1, dat, B, He)
                     Call WriteLimitRow(StringTable2.GetText(1096276), dat.HeartMeanSigma, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, ID, He)
 
                 Case 3
-                    LoadStageSettings(0, 1, dat, B, He)
+                    WriteDesignHeading(0, 1, dat, B, He)
                     Call WriteLimitRow(StringTable2.GetText(1096311), dat.HeartMeanW2, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, ID, He)
 
                 Case 4
-                    LoadStageSettings(0, 1, dat, B, He)
+                    WriteDesignHeading(0, 1, dat, B, He)
                     Call WriteLimitRow(StringTable2.GetText(1096346), dat.HeartMeanO, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, ID, He)
 
                 Case 5
-                    LoadStageSettings(0, 1, dat, B, He)
+                    WriteDesignHeading(0, 1, dat, B, He)
                     Call WriteLimitRow(StringTable2.GetText(668385), dat.HeartMeanSlab, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, ID, He)
 
                 Case 8
-                    LoadStageSettings(0, 1, dat, B, He)
+                    WriteDesignHeading(0, 1, dat, B, He)
 
                     Call WriteLimitRow(StringTable2.GetText(668061), dat.HeartMean.CI, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, ID, He)
 
@@ -71,7 +71,7 @@ Namespace Charting
                     Call WriteMaxNNotes(dat, He)
 
                 Case 9
-                    LoadStageSettings(0, 1, dat, B, He)
+                    WriteDesignHeading(0, 1, dat, B, He)
 
                     ' The log-scale mean uses the secondary footnotes, while case 8 uses the plain
                     ' ones.
@@ -80,7 +80,7 @@ Namespace Charting
                     Call WriteSecondaryMaxNNotes(dat, He)
 
                 Case 10
-                    ' With B.Active = 0 this option writes nothing, not even the LoadStageSettings
+                    ' With B.Active = 0 this option writes nothing, not even the WriteDesignHeading
                     ' setup, because the Then branch is empty.
                     If B.Active = 0 Then
                     Else
@@ -91,41 +91,41 @@ Namespace Charting
                         limitRow.Lower = B.P2B.D.LCL(1)
                         limitRow.Upper = B.P2B.D.UCL(1)
 
-                        LoadStageSettings(0, 1, dat, B, He)
+                        WriteDesignHeading(0, 1, dat, B, He)
                         Call WriteLimitRow(StringTable2.GetText(668189), limitRow, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, ID, He)
                     End If
 
                     'HEARTANALYSISCHANGE
 
                 Case 61
-                    LoadStageSettings(1, 1, dat, B, He)
+                    WriteDesignHeading(1, 1, dat, B, He)
 
                     ' Change and slope options write through WriteLimitRowByIndex, which also
                     ' takes dat.HeartPValue. Mean options pass no p-value.
                     Call WriteLimitRowByIndex(StringTable2.GetText(1096311), dat.HeartSlabDifW2, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
 
                 Case 62
-                    LoadStageSettings(1, 1, dat, B, He)
+                    WriteDesignHeading(1, 1, dat, B, He)
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(1096346), dat.HeartSlabDifO, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
 
                 Case 63
-                    LoadStageSettings(1, 1, dat, B, He)
+                    WriteDesignHeading(1, 1, dat, B, He)
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(668385), dat.HeartSlabDifSlab, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
 
                 Case 64
-                    LoadStageSettings(1, 1, dat, B, He)
+                    WriteDesignHeading(1, 1, dat, B, He)
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(670046), dat.HeartSlabDifCI, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
 
                 Case 65
-                    LoadStageSettings(1, 1, dat, B, He)
+                    WriteDesignHeading(1, 1, dat, B, He)
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(1096414), dat.HeartLogSlabDifOCI, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
 
                 Case 66
-                    LoadStageSettings(1, 1, dat, B, He)
+                    WriteDesignHeading(1, 1, dat, B, He)
                     ' The limits become the -1.7E+308 marker only when both the value and Sig of
                     ' HeartStdDev are zero. DiMSD is written as the value in both branches. And
                     ' does not short-circuit, so both fields are read every time.
@@ -144,14 +144,14 @@ Namespace Charting
                     Call WriteLimitRowByIndex(StringTable2.GetText(670122), limitRow, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
 
                 Case 67
-                    LoadStageSettings(1, 1, dat, B, He)
+                    WriteDesignHeading(1, 1, dat, B, He)
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(668061), dat.HeartDiffmean.CI, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
 
                     Call WriteMaxNNotes(dat, He)
                 Case 68
 
-                    LoadStageSettings(1, 1, dat, B, He)
+                    WriteDesignHeading(1, 1, dat, B, He)
 
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(1096381), dat.HeartLogDifMeanO.CI, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
@@ -163,7 +163,7 @@ Namespace Charting
                     ' The section is prepared before the B.Active test. With B.Active = 0 this
                     ' option leaves a prepared section with no row, while case 10 tests first and
                     ' prepares nothing.
-                    LoadStageSettings(1, 1, dat, B, He)
+                    WriteDesignHeading(1, 1, dat, B, He)
                     If B.Active = 0 Then
                     Else
 
@@ -193,15 +193,15 @@ Namespace Charting
                     'HEARTANALYSISSLOPE
 
                 Case 70
-                    LoadStageSettings(2, 1, dat, B, He)
+                    WriteDesignHeading(2, 1, dat, B, He)
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(1096311), dat.HeartSlabSlopeW2, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
                 Case 71
-                    LoadStageSettings(2, 1, dat, B, He)
+                    WriteDesignHeading(2, 1, dat, B, He)
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(1096346), dat.HeartSlabSlopeO, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
                 Case 72
-                    LoadStageSettings(2, 1, dat, B, He)
+                    WriteDesignHeading(2, 1, dat, B, He)
 
                     ' The slope limits come straight from HeartStats, with no zero test like the
                     ' one in case 66.
@@ -212,34 +212,34 @@ Namespace Charting
                     Call WriteLimitRowByIndex(StringTable2.GetText(670950), limitRow, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
 
                 Case 73
-                    LoadStageSettings(2, 1, dat, B, He)
+                    WriteDesignHeading(2, 1, dat, B, He)
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(670985), dat.HeartStats.SlabSlopeSlab, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
                 Case 74
-                    LoadStageSettings(2, 1, dat, B, He)
+                    WriteDesignHeading(2, 1, dat, B, He)
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(671008), dat.HeartStats.SlabSlopeCI, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
                 Case 75
-                    LoadStageSettings(2, 1, dat, B, He)
+                    WriteDesignHeading(2, 1, dat, B, He)
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(668879), dat.HeartStats.SlabSlopeS, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
                 Case 76
-                    LoadStageSettings(2, 1, dat, B, He)
+                    WriteDesignHeading(2, 1, dat, B, He)
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(572386), dat.HeartStats.SlabSlopeSig, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
 
                 Case 77
-                    LoadStageSettings(2, 1, dat, B, He)
+                    WriteDesignHeading(2, 1, dat, B, He)
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(671056), dat.HeartStats.SlabSlopeO2, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
 
                 Case 78
-                    LoadStageSettings(2, 1, dat, B, He)
+                    WriteDesignHeading(2, 1, dat, B, He)
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(670915), dat.HeartStats.SlabSlopeSW, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
 
                 Case 79
-                    LoadStageSettings(2, 1, dat, B, He)
+                    WriteDesignHeading(2, 1, dat, B, He)
 
                     ' As in case 69, the section is already prepared when B.Active = 0 and no row
                     ' follows.
