@@ -8,8 +8,7 @@ Partial Friend NotInheritable Class ReportBuilder12
 	Function NextStepSize(ByRef d As Integer) As Integer
 		Dim e As Integer
 		If d <= 99 Then
-			e = d + 1
-			Return e
+			Return d + 1
 		End If
 		Select Case d
 			Case 100 To 109
