@@ -3,7 +3,7 @@ Partial Module ReportWriter3
 
     ''' <summary>
     ''' Writes two heading lines, an optional note and the tab ruler, then the labelled rows. It
-    ''' writes everything through datHTM, starting at and returning to position 0,0. Of the
+    ''' writes everything through he, starting at and returning to position 0,0. Of the
     ''' parameters, p1 appears only in the last row and p3 only when sectionType is 3.
     ''' </summary>
     Private Sub WriteRulerHeader(ByVal sectionType As Integer, ByVal titleType As Integer, _
@@ -14,7 +14,7 @@ Partial Module ReportWriter3
                                  ByVal reserved As Integer, _
                                  ByVal p1 As String, ByVal p2 As String, ByVal p3 As String, _
                                  ByVal noteType As Integer, _
-                                 ByRef datHTM As PlotData.HeType)
+                                 ByRef he As PlotData.HeType)
 
         Dim position2 As String
         Dim s2Common As String
@@ -23,7 +23,7 @@ Partial Module ReportWriter3
         Dim nRow As Integer = 0
         Dim nCol As Integer = 0
 
-        ReportPrinter.SetPosition(datHTM, nRow, nCol)
+        ReportPrinter.SetPosition(he, nRow, nCol)
         ' Only layoutMode 0 to 2 and sectionType 0 to 3 are handled. Any other value leaves
         ' s1Common or s2Common as Nothing, and that is still passed on below.
         Select Case layoutMode
@@ -69,7 +69,7 @@ Partial Module ReportWriter3
                             p3 & StringTable2.GetText(1095240)
                 End Select
         End Select
-        ReportPrinter.WriteCell(s2Common, 0, datHTM)
+        ReportPrinter.WriteCell(s2Common, 0, he)
 
         ' There is no case for titleType 2, so that value leaves position2 as Nothing before it is
         ' written.
@@ -83,23 +83,23 @@ Partial Module ReportWriter3
             Case 4
                 position2 = StringTable2.GetText(1095116)
         End Select
-        ReportPrinter.WriteCell(position2, 0, datHTM)
+        ReportPrinter.WriteCell(position2, 0, he)
 
         ' A noteType of 0 writes no note line at all.
         Select Case noteType
             Case 0
 
             Case 1
-                ReportPrinter.WriteCell(StringTable2.GetText(1095561), 0, datHTM)
+                ReportPrinter.WriteCell(StringTable2.GetText(1095561), 0, he)
             Case 2
-                ReportPrinter.WriteCell(StringTable2.GetText(1095608), 0, datHTM)
+                ReportPrinter.WriteCell(StringTable2.GetText(1095608), 0, he)
             Case 3
-                ReportPrinter.WriteCell(StringTable2.GetText(1095647), 0, datHTM)
+                ReportPrinter.WriteCell(StringTable2.GetText(1095647), 0, he)
         End Select
 
         ' The heading lines are committed before the ruler is set. The tab stops are applied only
         ' after that and before the labelled rows.
-        ReportPrinter.Commit(datHTM)
+        ReportPrinter.Commit(he)
 
         'insertamos la regla
         Select Case rulerType
@@ -117,11 +117,11 @@ Partial Module ReportWriter3
                                                3.0, 3.8, 4.6, 5.4, 6.2, 7.2, 7.4, _
                                                1, 1, 1, 1, 1, 1, 1, 1, 1)
         End Select
-        ReportPrinter.ApplyTabsToSelection(datRuler, datHTM)
+        ReportPrinter.ApplyTabsToSelection(datRuler, he)
 
         nCol = 1
         nRow = 1
-        ReportPrinter.SetPosition(datHTM, nCol, nRow)
+        ReportPrinter.SetPosition(he, nCol, nRow)
         ' Section type 3 gets three rows of eight cells. Every other type gets two rows of seven
         ' cells.
         Select Case sectionType
@@ -134,7 +134,7 @@ Partial Module ReportWriter3
                           StringTable2.GetText(84038), 0, _
                           StringTable2.GetText(620643), 0, _
                           StringTable2.GetText(1095710), 0, _
-                          datHTM)
+                          he)
                 ReportPrinter.WriteCell(StringTable2.GetText(256984), 0, _
                           StringTable2.GetText(271949), 0, _
                           StringTable2.GetText(1085613), 0, _
@@ -143,7 +143,7 @@ Partial Module ReportWriter3
                           StringTable2.GetText(803040), 0, _
                           StringTable2.GetText(1071172), 0, _
                           StringTable2.GetText(856468), 0, _
-                          datHTM)
+                          he)
                 ReportPrinter.WriteCell(StringTable2.GetText(185100), 0, _
                           s1Common, 0, _
                           StringTable2.GetText(402948), 0, _
@@ -152,7 +152,7 @@ Partial Module ReportWriter3
                           StringTable2.GetText(527484), 0, _
                           StringTable2.GetText(1071232), 0, _
                           StringTable2.GetText(813061) & p1 & StringTable2.GetText(269294), 0, _
-                          datHTM)
+                          he)
 
             Case Else
                 Dim simbolo1 As String
@@ -178,7 +178,7 @@ Partial Module ReportWriter3
                           simbolo1, 0, _
                           StringTable2.GetText(803040), 0, _
                           StringTable2.GetText(710204), 0, _
-                          datHTM)
+                          he)
 
                 ReportPrinter.WriteCell(StringTable2.GetText(185100), 0, _
                           StringTable2.GetText(1085651), 0, _
@@ -187,13 +187,13 @@ Partial Module ReportWriter3
                           simbolo2, 0, _
                           StringTable2.GetText(527484), 0, _
                           StringTable2.GetText(813061) & p1 & StringTable2.GetText(269294), 0, _
-                          datHTM)
+                          he)
 
         End Select
         ' The position is reset to the origin so that later writes start from 0,0.
         nCol = 0
         nRow = 0
-        ReportPrinter.SetPosition(datHTM, nCol, nRow)
+        ReportPrinter.SetPosition(he, nCol, nRow)
 
     End Sub
 
