@@ -294,16 +294,16 @@ BBLab1:
         ' Each array is sized Nb + 1 and filled from index 1.
         ReDim Boot.P2B.D.X(Boot.Nb), Boot.P2B.O.X(Boot.Nb), Boot.P2B.r.X(Boot.Nb)
 
-        Dim Ma As Integer
+        Dim Replicate As Integer
         Dim MarginalS1() As Integer
         Dim MarginalS2() As Integer
-        ' Int truncates each count before summing, so TN and TL are whole group sizes.
-        Dim TN As Integer = CInt(Int(RENLEVO_Beta.Successes1) + Int(RENLEVO_Beta.Failures1))
-        Dim TL As Integer = CInt(Int(RENLEVO_Beta.Successes2) + Int(RENLEVO_Beta.Failures2))
+        ' Int truncates each count before summing, so Size1 and Size2 are whole group sizes.
+        Dim Size1 As Integer = CInt(Int(RENLEVO_Beta.Successes1) + Int(RENLEVO_Beta.Failures1))
+        Dim Size2 As Integer = CInt(Int(RENLEVO_Beta.Successes2) + Int(RENLEVO_Beta.Failures2))
 
         'generate the bootstrap counts
-        Call GenerateBinomialSamples(TN, RENLEVO_Beta.P1, Boot.Nb, MarginalS1)
-        Call GenerateBinomialSamples(TL, RENLEVO_Beta.P2, Boot.Nb, MarginalS2)
+        Call GenerateBinomialSamples(Size1, RENLEVO_Beta.P1, Boot.Nb, MarginalS1)
+        Call GenerateBinomialSamples(Size2, RENLEVO_Beta.P2, Boot.Nb, MarginalS2)
 
         Dim Prop1 As Double
         Dim Prop2 As Double
@@ -313,17 +313,17 @@ BBLab1:
         Dim F2 As Double
 
         'calculate statistics
-        For Ma = 1 To Boot.Nb
-            If Ma Mod 100 = 0 Then
-                RichTextHelper.AppendNote(PanelFrm.RichTextBox_Notes, StringTable2.GetText(834732) & Ma)
-                If Ma Mod 500 = 0 Then AppHelpers.Tick()
+        For Replicate = 1 To Boot.Nb
+            If Replicate Mod 100 = 0 Then
+                RichTextHelper.AppendNote(PanelFrm.RichTextBox_Notes, StringTable2.GetText(834732) & Replicate)
+                If Replicate Mod 500 = 0 Then AppHelpers.Tick()
             End If
-            ' MarginalS1(Ma) is read as the success count of replicate Ma. Failures are the
+            ' MarginalS1(Replicate) is read as the success count of that replicate. Failures are the
             ' remainder of the group size.
-            S1 = MarginalS1(Ma)
-            F1 = TN - S1
-            S2 = MarginalS2(Ma)
-            F2 = TL - S2
+            S1 = MarginalS1(Replicate)
+            F1 = Size1 - S1
+            S2 = MarginalS2(Replicate)
+            F2 = Size2 - S2
 
             ' Type 1 replaces only zero cells, type 2 adds the adjustment to every cell, and any
             ' other type leaves the counts unchanged.
@@ -344,7 +344,7 @@ BBLab1:
             Prop2 = S2 / (S2 + F2)
             ' The difference is taken before the 0.5 fallback, so it reflects only the chosen
             ' correction.
-            Boot.P2B.D.X(Ma) = Prop1 - Prop2
+            Boot.P2B.D.X(Replicate) = Prop1 - Prop2
             ' If a cell is still zero (no correction chosen, or an adjustment of 0), all four
             ' cells get 0.5 so both logs stay finite. For example, S1 = 0 and F1 = 10 give Prop1 =
             ' 0.5 / 11.
@@ -357,10 +357,10 @@ BBLab1:
 
             Prop1 = S1 / (S1 + F1)
             Prop2 = S2 / (S2 + F2)
-            Boot.P2B.O.X(Ma) = Math.Log(Prop1 * (1 - Prop2) / Prop2 / (1 - Prop1))
-            Boot.P2B.r.X(Ma) = Math.Log(Prop1 / Prop2)
+            Boot.P2B.O.X(Replicate) = Math.Log(Prop1 * (1 - Prop2) / Prop2 / (1 - Prop1))
+            Boot.P2B.r.X(Replicate) = Math.Log(Prop1 / Prop2)
 
-        Next Ma
+        Next Replicate
 
 
         ReDim MarginalS1(0)
