@@ -213,7 +213,7 @@ Partial Public NotInheritable Class Prop2Inference2014
         End If
 
         If _bootOptions.Active <> 0 Then
-            ReportWriter3.ComputeLogOddsTables(_options, _bootOptions, _panel)
+            ReportWriter3.ComputeBootstrapDistributions(_options, _bootOptions, _panel)
         End If
 
         RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(1080049))

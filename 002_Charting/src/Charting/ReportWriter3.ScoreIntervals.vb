@@ -287,7 +287,7 @@ BBLab1:
 
 
     'Computes the bootstrap distributions of the difference, log odds ratio and log ratio
-    Public Sub ComputeLogOddsTables(ByRef RENLEVO_Beta As Statistics.AnalysisInput, _
+    Public Sub ComputeBootstrapDistributions(ByRef RENLEVO_Beta As Statistics.AnalysisInput, _
                                     ByRef Boot As Network.BootType, _
                                     ByRef PanelFrm As BRAVATRO.PanelFrm)
 
