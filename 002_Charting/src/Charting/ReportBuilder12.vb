@@ -358,7 +358,7 @@ Partial Friend NotInheritable Class ReportBuilder12
         ' variable's range) comes before the fit that sums them, and the contour plot, drawn when
         ' its switch (record 133) is set, takes the fitted terms over those ranges. A failed check,
         ' too few rows or term labels that do not parse end the run with the message in the notes.
-        LoadNotesForRow(ProcIdNum)
+        ReadOptions(ProcIdNum)
         If Len(_errorMessage) = 0 Then ComputeRankStatistics()
         If Len(_errorMessage) = 0 Then RunContourCalculation()
         If Len(_errorMessage) > 0 Then

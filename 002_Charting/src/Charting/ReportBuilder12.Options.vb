@@ -4,12 +4,12 @@ Namespace Charting
 Partial Friend NotInheritable Class ReportBuilder12
 	
 	''' <summary>
-	''' Reads the saved options for the row into working fields and exits early with _errorMessage
+	''' Reads the saved options for the procedure into working fields and exits early with _errorMessage
 	''' set when the chosen variables cannot be used; the output form is reset only when every check
 	''' passes.
 	''' </summary>
-	Private Sub LoadNotesForRow(ByVal row As Integer)
-		LookupTables.RouteByCode(row, _messageTexts)
+	Private Sub ReadOptions(ByVal procedureId As Integer)
+		LookupTables.RouteByCode(procedureId, _messageTexts)
 		With _panelForm
 			RichTextHelper.AppendNote(.RichTextBox_Notes, _messageTexts(14))
 		End With
