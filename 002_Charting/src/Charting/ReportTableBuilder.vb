@@ -323,8 +323,8 @@ Namespace Charting
             End If
             BuildStatisticsReport()
             WriteReport()
-            BuildReport2()
-            BuildReport()
+            WriteAnovaTable()
+            WriteDesignSummary()
             WriteThreeWayTables()
             WriteSummaryReport()
             BuildRankedPlot()

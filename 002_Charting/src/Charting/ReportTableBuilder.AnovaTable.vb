@@ -3,7 +3,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
 
 #Region "6170"
 
-    Private Sub BuildReport2()
+    Private Sub WriteAnovaTable()
         TotalArea = InitialArea
         ' Subtracts n times Depth2 squared from MeanRank. For example, 100 - 10*3*3 = 10.
         LowerFence = MeanRank - (_sampleCount * Depth2 * Depth2)

@@ -4,7 +4,7 @@ Option Explicit On
 Namespace Charting
 Partial Friend NotInheritable Class ReportTableBuilder
 
-    Private Sub BuildReport()
+    Private Sub WriteDesignSummary()
         ' local statistics
         ReportSettings.LayoutSettings.ReportStyle = 12 + ItemLimit
         ' output variables
