@@ -5,23 +5,23 @@ Namespace Charting
 
         ''' <summary>
         ''' Writes one report section chosen by m. Each option first prepares the section, with
-        ''' LoadStageSettings for limit rows and BuildStatusReport for summary rows, and then writes
+        ''' WriteDesignHeading for limit rows and BuildStatusReport for summary rows, and then writes
         ''' its row, so the setup call has to stay ahead of the write. An m with no Case, such as 17
         ''' or 26, only sets FirstSectionTitle. He is ByRef, so that assignment reaches the caller.
         ''' </summary>
         Public Sub FillResult(ByRef m As Integer, ByRef dat As Statistics.AnalysisInput, ByRef B As Network.BootType, ByRef He As PlotData.HeType)
 
             ' Holds a limit row built from separate fields in cases 10, 66, 69, 72 and 79. Only
-            ' one Case runs per call, so ije is filled at most once, and only case 10 assigns its
+            ' one Case runs per call, so limitRow is filled at most once, and only case 10 assigns its
             ' SE.
-            Dim ije As EquivalenceTests.ConLimType
+            Dim limitRow As EquivalenceTests.ConLimType
 
             ' ID stays 0 here and goes unchanged to every limit-row writer.
             Dim ID As Integer = 0
             ' This is set before the Select, so it is 1 even when m matches no option.
             He.FirstSectionTitle = 1
 
-            ' Limit-row options call LoadStageSettings with first argument 0 for means (1 to 10),
+            ' Limit-row options call WriteDesignHeading with first argument 0 for means (1 to 10),
             ' 1 for change (61 to 69) and 2 for slope (70 to 79). Summary options pass the same 0,
             ' 1 or 2 as the first argument of BuildStatusReport and the third of FormatRow. The
             ' case labels are not contiguous, and a repeated label would never run, because the
@@ -30,39 +30,39 @@ Namespace Charting
 
                 'HEARTANALYSISMEAN
                 Case 7
-                    LoadStageSettings(0, 1, dat, B, He)
+                    WriteDesignHeading(0, 1, dat, B, He)
                     ' Every mean row passes the same HeartMeanMSDBoot, HeartMeanMSDExact and
                     ' HeartMeanMSDBootExact fields. Only the title and the main limits differ
                     ' between options 1 to 9.
                     Call WriteLimitRow(StringTable2.GetText(668072), dat.HeartMeanMSD, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, ID, He)
 
                 Case 6
-                    LoadStageSettings(0, 1, dat, B, He)
+                    WriteDesignHeading(0, 1, dat, B, He)
                     Call WriteLimitRow(StringTable2.GetText(1088408), dat.HeartMeanHR, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, ID, He)
 
                 Case 1
                     ' Case 1 is the only mean option that passes 0 as the second argument.
-                    LoadStageSettings(0, 0, dat, B, He)
+                    WriteDesignHeading(0, 0, dat, B, He)
                     Call WriteLimitRow(StringTable2.GetText(572474), dat.HeartMeanConv, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, ID, He)
 
                 Case 2
-                    LoadStageSettings(0, 1, dat, B, He)
+                    WriteDesignHeading(0, 1, dat, B, He)
                     Call WriteLimitRow(StringTable2.GetText(1096276), dat.HeartMeanSigma, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, ID, He)
 
                 Case 3
-                    LoadStageSettings(0, 1, dat, B, He)
+                    WriteDesignHeading(0, 1, dat, B, He)
                     Call WriteLimitRow(StringTable2.GetText(1096311), dat.HeartMeanW2, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, ID, He)
 
                 Case 4
-                    LoadStageSettings(0, 1, dat, B, He)
+                    WriteDesignHeading(0, 1, dat, B, He)
                     Call WriteLimitRow(StringTable2.GetText(1096346), dat.HeartMeanO, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, ID, He)
 
                 Case 5
-                    LoadStageSettings(0, 1, dat, B, He)
+                    WriteDesignHeading(0, 1, dat, B, He)
                     Call WriteLimitRow(StringTable2.GetText(668385), dat.HeartMeanSlab, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, ID, He)
 
                 Case 8
-                    LoadStageSettings(0, 1, dat, B, He)
+                    WriteDesignHeading(0, 1, dat, B, He)
 
                     Call WriteLimitRow(StringTable2.GetText(668061), dat.HeartMean.CI, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, ID, He)
 
@@ -71,7 +71,7 @@ Namespace Charting
                     Call WriteMaxNNotes(dat, He)
 
                 Case 9
-                    LoadStageSettings(0, 1, dat, B, He)
+                    WriteDesignHeading(0, 1, dat, B, He)
 
                     ' The log-scale mean uses the secondary footnotes, while case 8 uses the plain
                     ' ones.
@@ -80,78 +80,78 @@ Namespace Charting
                     Call WriteSecondaryMaxNNotes(dat, He)
 
                 Case 10
-                    ' With B.Active = 0 this option writes nothing, not even the LoadStageSettings
+                    ' With B.Active = 0 this option writes nothing, not even the WriteDesignHeading
                     ' setup, because the Then branch is empty.
                     If B.Active = 0 Then
                     Else
                         ' Only the first bootstrap limits, at index 1, are used. This is the only
                         ' branch here that also fills SE.
-                        ije.Value = B.P2B.D.Value
-                        ije.SE = B.P2B.D.S
-                        ije.Lower = B.P2B.D.LCL(1)
-                        ije.Upper = B.P2B.D.UCL(1)
+                        limitRow.Value = B.P2B.D.Value
+                        limitRow.SE = B.P2B.D.S
+                        limitRow.Lower = B.P2B.D.LCL(1)
+                        limitRow.Upper = B.P2B.D.UCL(1)
 
-                        LoadStageSettings(0, 1, dat, B, He)
-                        Call WriteLimitRow(StringTable2.GetText(668189), ije, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, ID, He)
+                        WriteDesignHeading(0, 1, dat, B, He)
+                        Call WriteLimitRow(StringTable2.GetText(668189), limitRow, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, ID, He)
                     End If
 
                     'HEARTANALYSISCHANGE
 
                 Case 61
-                    LoadStageSettings(1, 1, dat, B, He)
+                    WriteDesignHeading(1, 1, dat, B, He)
 
                     ' Change and slope options write through WriteLimitRowByIndex, which also
                     ' takes dat.HeartPValue. Mean options pass no p-value.
                     Call WriteLimitRowByIndex(StringTable2.GetText(1096311), dat.HeartSlabDifW2, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
 
                 Case 62
-                    LoadStageSettings(1, 1, dat, B, He)
+                    WriteDesignHeading(1, 1, dat, B, He)
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(1096346), dat.HeartSlabDifO, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
 
                 Case 63
-                    LoadStageSettings(1, 1, dat, B, He)
+                    WriteDesignHeading(1, 1, dat, B, He)
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(668385), dat.HeartSlabDifSlab, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
 
                 Case 64
-                    LoadStageSettings(1, 1, dat, B, He)
+                    WriteDesignHeading(1, 1, dat, B, He)
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(670046), dat.HeartSlabDifCI, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
 
                 Case 65
-                    LoadStageSettings(1, 1, dat, B, He)
+                    WriteDesignHeading(1, 1, dat, B, He)
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(1096414), dat.HeartLogSlabDifOCI, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
 
                 Case 66
-                    LoadStageSettings(1, 1, dat, B, He)
+                    WriteDesignHeading(1, 1, dat, B, He)
                     ' The limits become the -1.7E+308 marker only when both the value and Sig of
                     ' HeartStdDev are zero. DiMSD is written as the value in both branches. And
                     ' does not short-circuit, so both fields are read every time.
                     If dat.HeartStdDev.Value = 0 And dat.HeartStdDev.Sig = 0 Then
-                        ije.Value = dat.HeartStats.DiMSD
-                        ije.Lower = -1.7E+308
-                        ije.Upper = -1.7E+308
+                        limitRow.Value = dat.HeartStats.DiMSD
+                        limitRow.Lower = -1.7E+308
+                        limitRow.Upper = -1.7E+308
                     Else
-                        ije.Value = dat.HeartStats.DiMSD
-                        ije.Lower = dat.HeartStats.DiMSDLCL
-                        ije.Upper = dat.HeartStats.DiMSDUCL
+                        limitRow.Value = dat.HeartStats.DiMSD
+                        limitRow.Lower = dat.HeartStats.DiMSDLCL
+                        limitRow.Upper = dat.HeartStats.DiMSDUCL
                     End If
 
                     ' This row carries the same bootstrap, exact and p-value fields as the other
-                    ' change rows; only the limits come from ije.
-                    Call WriteLimitRowByIndex(StringTable2.GetText(670122), ije, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
+                    ' change rows; only the limits come from limitRow.
+                    Call WriteLimitRowByIndex(StringTable2.GetText(670122), limitRow, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
 
                 Case 67
-                    LoadStageSettings(1, 1, dat, B, He)
+                    WriteDesignHeading(1, 1, dat, B, He)
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(668061), dat.HeartDiffmean.CI, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
 
                     Call WriteMaxNNotes(dat, He)
                 Case 68
 
-                    LoadStageSettings(1, 1, dat, B, He)
+                    WriteDesignHeading(1, 1, dat, B, He)
 
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(1096381), dat.HeartLogDifMeanO.CI, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
@@ -163,7 +163,7 @@ Namespace Charting
                     ' The section is prepared before the B.Active test. With B.Active = 0 this
                     ' option leaves a prepared section with no row, while case 10 tests first and
                     ' prepares nothing.
-                    LoadStageSettings(1, 1, dat, B, He)
+                    WriteDesignHeading(1, 1, dat, B, He)
                     If B.Active = 0 Then
                     Else
 
@@ -174,72 +174,72 @@ Namespace Charting
                         ' the marker instead. Arguments above about 709.78 overflow to infinity,
                         ' and an infinite value compares equal to an infinite limit.
                         If Math.Exp(B.P2B.r.Value) >= Math.Exp(B.P2B.r.LCL(1)) And Math.Exp(B.P2B.r.Value) <= Math.Exp(B.P2B.r.UCL(1)) Then
-                            ije.Value = Math.Exp(B.P2B.r.Value)
-                            ije.Lower = Math.Exp(B.P2B.r.LCL(1))
-                            ije.Upper = Math.Exp(B.P2B.r.UCL(1))
+                            limitRow.Value = Math.Exp(B.P2B.r.Value)
+                            limitRow.Lower = Math.Exp(B.P2B.r.LCL(1))
+                            limitRow.Upper = Math.Exp(B.P2B.r.UCL(1))
                         Else
                             ' The value and both limits take the same -1.7E+308 marker that case
                             ' 66 puts in its limits, so the row is still written with the marker
                             ' in place of every number.
-                            ije.Value = -1.7E+308
-                            ije.Lower = -1.7E+308
-                            ije.Upper = -1.7E+308
+                            limitRow.Value = -1.7E+308
+                            limitRow.Lower = -1.7E+308
+                            limitRow.Upper = -1.7E+308
                         End If
 
-                        Call WriteLimitRowByIndex(StringTable2.GetText(668189), ije, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
+                        Call WriteLimitRowByIndex(StringTable2.GetText(668189), limitRow, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
 
                     End If
 
                     'HEARTANALYSISSLOPE
 
                 Case 70
-                    LoadStageSettings(2, 1, dat, B, He)
+                    WriteDesignHeading(2, 1, dat, B, He)
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(1096311), dat.HeartSlabSlopeW2, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
                 Case 71
-                    LoadStageSettings(2, 1, dat, B, He)
+                    WriteDesignHeading(2, 1, dat, B, He)
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(1096346), dat.HeartSlabSlopeO, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
                 Case 72
-                    LoadStageSettings(2, 1, dat, B, He)
+                    WriteDesignHeading(2, 1, dat, B, He)
 
                     ' The slope limits come straight from HeartStats, with no zero test like the
                     ' one in case 66.
-                    ije.Value = dat.HeartStats.SlopeMSD
-                    ije.Lower = dat.HeartStats.SlopeMSDLCL
-                    ije.Upper = dat.HeartStats.SlopeMSDUCL
+                    limitRow.Value = dat.HeartStats.SlopeMSD
+                    limitRow.Lower = dat.HeartStats.SlopeMSDLCL
+                    limitRow.Upper = dat.HeartStats.SlopeMSDUCL
 
-                    Call WriteLimitRowByIndex(StringTable2.GetText(670950), ije, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
+                    Call WriteLimitRowByIndex(StringTable2.GetText(670950), limitRow, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
 
                 Case 73
-                    LoadStageSettings(2, 1, dat, B, He)
+                    WriteDesignHeading(2, 1, dat, B, He)
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(670985), dat.HeartStats.SlabSlopeSlab, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
                 Case 74
-                    LoadStageSettings(2, 1, dat, B, He)
+                    WriteDesignHeading(2, 1, dat, B, He)
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(671008), dat.HeartStats.SlabSlopeCI, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
                 Case 75
-                    LoadStageSettings(2, 1, dat, B, He)
+                    WriteDesignHeading(2, 1, dat, B, He)
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(668879), dat.HeartStats.SlabSlopeS, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
                 Case 76
-                    LoadStageSettings(2, 1, dat, B, He)
+                    WriteDesignHeading(2, 1, dat, B, He)
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(572386), dat.HeartStats.SlabSlopeSig, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
 
                 Case 77
-                    LoadStageSettings(2, 1, dat, B, He)
+                    WriteDesignHeading(2, 1, dat, B, He)
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(671056), dat.HeartStats.SlabSlopeO2, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
 
                 Case 78
-                    LoadStageSettings(2, 1, dat, B, He)
+                    WriteDesignHeading(2, 1, dat, B, He)
 
                     Call WriteLimitRowByIndex(StringTable2.GetText(670915), dat.HeartStats.SlabSlopeSW, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
 
                 Case 79
-                    LoadStageSettings(2, 1, dat, B, He)
+                    WriteDesignHeading(2, 1, dat, B, He)
 
                     ' As in case 69, the section is already prepared when B.Active = 0 and no row
                     ' follows.
@@ -249,11 +249,11 @@ Namespace Charting
                         ' The bootstrap value and its first limits are back-transformed with no
                         ' range test. For example, O.Value 0.693 writes about 2.0, and limits 0
                         ' and 1.386 write 1.0 and 4.0.
-                        ije.Value = Math.Exp(B.P2B.O.Value)
-                        ije.Lower = Math.Exp(B.P2B.O.LCL(1))
-                        ije.Upper = Math.Exp(B.P2B.O.UCL(1))
+                        limitRow.Value = Math.Exp(B.P2B.O.Value)
+                        limitRow.Lower = Math.Exp(B.P2B.O.LCL(1))
+                        limitRow.Upper = Math.Exp(B.P2B.O.UCL(1))
 
-                        Call WriteLimitRowByIndex(StringTable2.GetText(668189), ije, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
+                        Call WriteLimitRowByIndex(StringTable2.GetText(668189), limitRow, dat.HeartMeanMSDBoot, dat.HeartMeanMSDExact, dat.HeartMeanMSDBootExact, dat.HeartPValue, ID, He)
                     End If
 
 
