@@ -4,15 +4,15 @@ using Extreme.Mathematics.Curves;
 
 namespace Extreme.Mathematics
 {
-    // The series and helpers that Special.2 (zeta, Airy and Bessel J functions) reads. Where
-    // Special.2 gives a Chebyshev series in full it only needs a field to hold it; the other
+    // The series and helpers that Special.ZetaAiryBesselJ (zeta, Airy and Bessel J functions) reads. Where
+    // Special.ZetaAiryBesselJ gives a Chebyshev series in full it only needs a field to hold it; the other
     // series are computed once, on first use, by interpolating the function they stand for at
     // Chebyshev points. Reference values come from the Maclaurin series evaluated in fixed-point
     // arithmetic (so the cancellation of large terms costs no accuracy) and, far out, from the
     // asymptotic expansions.
     public static partial class Special
     {
-        #region Fields that Special.2 fills
+        #region Fields that Special.ZetaAiryBesselJ fills
 
         private static double[] avk;
         private static readonly object avl = new object();
