@@ -10,9 +10,4 @@ namespace Extreme.Collections
         private T[] keyArray;
         private List<T> missingKeys;
     }
-
-    partial class ConstantIndex<T>
-    {
-        private readonly T constantValue;
-    }
 }
