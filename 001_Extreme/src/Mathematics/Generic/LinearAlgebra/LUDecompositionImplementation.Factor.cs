@@ -50,7 +50,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             this.luStorage = this.luMatrix.YF();
             // Pivots and the packed factors are written in place into luStorage.
             CoreImplementations<A>.Decompositions.LUDecompose(
-                luMatrix.RowCount, luMatrix.ColumnCount, this.luStorage, (Array1D<int>)this.pivots.O, out info);
+                luMatrix.RowCount, luMatrix.ColumnCount, this.luStorage, this.pivots.O, out info);
 
             // When writeBack is false the storage is not handed back, and the caller must do so
             // after it has used the storage.

@@ -60,7 +60,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             //
             int info = 0;
             CoreImplementations<A>.Decompositions.LUInvert(result.RowCount, result.Storage,
-                (Array1D<int>)pivots.O, out info);
+                pivots.O, out info);
 
             return result;
         }

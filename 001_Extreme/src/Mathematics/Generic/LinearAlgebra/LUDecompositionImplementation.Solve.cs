@@ -63,7 +63,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             var storage = denseResult.YF();
 
             CoreImplementations<A>.Decompositions.LUSolve(
-                operation, RowCount, 1, this.luStorage, (Array1D<int>)pivots.O, storage.AsArray2DFrom(0, result.Length), out info);
+                operation, RowCount, 1, this.luStorage, pivots.O, storage.AsArray2DFrom(0, result.Length), out info);
             // The storage is always handed back to the matrix after solving.
             luMatrix.YF(this.luStorage);
             denseResult.YF(storage);
@@ -130,7 +130,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             var storage = denseResult.YF();
 
             CoreImplementations<A>.Decompositions.LUSolve(
-                operation, RowCount, result.ColumnCount, this.luStorage, (Array1D<int>)pivots.O, storage, out info);
+                operation, RowCount, result.ColumnCount, this.luStorage, pivots.O, storage, out info);
 
             luMatrix.YF(this.luStorage);
             denseResult.YF(storage);
