@@ -14,8 +14,6 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             if (Object.ReferenceEquals(matrix, null))
                 throw new ArgumentNullException("matrix");
 
-            this.singularityTolerance = Operations<A>.Epsilon;
-
             this.singularityTolerance = Operations<A>.Multiply(
                 Operations<A>.Epsilon,
                 Operations<A>.FromInt32(Math.Min(matrix.RowCount, matrix.ColumnCount)));
