@@ -399,11 +399,11 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             if (x.Stride == 1)
             {
                 var xValues = new Array1D<DoubleComplex>(x.Values, x.Offset);
-                QQ.O(n, (DoubleComplex)da, xValues);
+                QQ.O(n, da, xValues);
                 return;
             }
 
-            QQ.O(n, (DoubleComplex)da, x);
+            QQ.O(n, da, x);
         }
 
         public override void MultiplyAndAddInPlace(int n, DoubleComplex a, Extreme.Collections.ArraySlice<DoubleComplex> x, Extreme.Collections.ArraySlice<DoubleComplex> y)

@@ -368,7 +368,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                     // A zero x[j] adds nothing to column j, so the column is skipped.
                     if (temp != 0)
                     {
-                        DoubleComplex temp2 = DoubleComplex.ConjugateMultiply(temp, (DoubleComplex)alpha);
+                        DoubleComplex temp2 = DoubleComplex.ConjugateMultiply(temp, alpha);
                         for (int i = 0; i < j; i++)
                             a[i, j] = a[i, j] + x[i] * temp2;
                         // This adds alpha*|x[j]|^2, a real value. For example x[j]=1+i and alpha=2
@@ -384,7 +384,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                     temp = x[j];
                     if (temp != 0)
                     {
-                        DoubleComplex temp2 = DoubleComplex.ConjugateMultiply(temp, (DoubleComplex)alpha);
+                        DoubleComplex temp2 = DoubleComplex.ConjugateMultiply(temp, alpha);
                         for (int i = j + 1; i < n; i++)
                             a[i, j] = a[i, j] + x[i] * temp2;
                         a[j, j] += temp * temp2;
