@@ -522,7 +522,6 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         /// </summary>
         public override double TwoNorm(int n, Extreme.Collections.ArraySlice<DoubleComplex> x)
         {
-            double result = 0;
             double norm = 0;
             double scale = 0;
             double ssq = 0;
@@ -587,8 +586,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 norm = scale * Math.Sqrt(ssq);
             }
 
-            result = norm;
-            return result;
+            return norm;
         }
         public override double RealOneNorm(int n, Extreme.Collections.ArraySlice<DoubleComplex> x)
         {
