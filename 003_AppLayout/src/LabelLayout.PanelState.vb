@@ -5,59 +5,59 @@ Partial Module LabelLayout
 
             ' A field counts as unset only while it is 0. Any field explicitly set to 0 is
             ' overwritten here, and nonzero values are kept.
-            If DefaultSetting01 = 0 Then DefaultSetting01 = CInt(80)
-            If DefaultSetting02 = 0 Then DefaultSetting02 = CInt(82)
-            If DefaultSetting03 = 0 Then DefaultSetting03 = CInt(90)
-            If DefaultSetting04 = 0 Then DefaultSetting04 = CInt(91)
+            If DefaultSetting01 = 0 Then DefaultSetting01 = 80
+            If DefaultSetting02 = 0 Then DefaultSetting02 = 82
+            If DefaultSetting03 = 0 Then DefaultSetting03 = 90
+            If DefaultSetting04 = 0 Then DefaultSetting04 = 91
 
-            If DefaultSetting05 = 0 Then DefaultSetting05 = CInt(84)
-            If DefaultSetting06 = 0 Then DefaultSetting06 = CInt(85)
-            If DefaultSetting07 = 0 Then DefaultSetting07 = CInt(92)
-            If DefaultSetting08 = 0 Then DefaultSetting08 = CInt(93)
+            If DefaultSetting05 = 0 Then DefaultSetting05 = 84
+            If DefaultSetting06 = 0 Then DefaultSetting06 = 85
+            If DefaultSetting07 = 0 Then DefaultSetting07 = 92
+            If DefaultSetting08 = 0 Then DefaultSetting08 = 93
 
-            If DefaultSetting09 = 0 Then DefaultSetting09 = CInt(81)
-            If DefaultSetting10 = 0 Then DefaultSetting10 = CInt(83)
-            If DefaultSetting11 = 0 Then DefaultSetting11 = CInt(15)
-            If DefaultSetting13 = 0 Then DefaultSetting13 = CInt(27)
+            If DefaultSetting09 = 0 Then DefaultSetting09 = 81
+            If DefaultSetting10 = 0 Then DefaultSetting10 = 83
+            If DefaultSetting11 = 0 Then DefaultSetting11 = 15
+            If DefaultSetting13 = 0 Then DefaultSetting13 = 27
 
-            If DefaultSetting12 = 0 Then DefaultSetting12 = CInt(60)
-            If DefaultSetting14 = 0 Then DefaultSetting14 = CInt(61)
-            If DefaultSetting15 = 0 Then DefaultSetting15 = CInt(12)
-            If DefaultSetting16 = 0 Then DefaultSetting16 = CInt(50)
+            If DefaultSetting12 = 0 Then DefaultSetting12 = 60
+            If DefaultSetting14 = 0 Then DefaultSetting14 = 61
+            If DefaultSetting15 = 0 Then DefaultSetting15 = 12
+            If DefaultSetting16 = 0 Then DefaultSetting16 = 50
 
-            If DefaultSetting17 = 0 Then DefaultSetting17 = CInt(51)
-            If DefaultSetting18 = 0 Then DefaultSetting18 = CInt(56)
-            If DefaultSetting19 = 0 Then DefaultSetting19 = CInt(57)
-            If DefaultSetting20 = 0 Then DefaultSetting20 = CInt(58)
+            If DefaultSetting17 = 0 Then DefaultSetting17 = 51
+            If DefaultSetting18 = 0 Then DefaultSetting18 = 56
+            If DefaultSetting19 = 0 Then DefaultSetting19 = 57
+            If DefaultSetting20 = 0 Then DefaultSetting20 = 58
 
-            If DefaultSetting21 = 0 Then DefaultSetting21 = CInt(70)
-            If DefaultSetting22 = 0 Then DefaultSetting22 = CInt(71)
-            If DefaultSetting23 = 0 Then DefaultSetting23 = CInt(72)
-            If DefaultSetting24 = 0 Then DefaultSetting24 = CInt(73)
+            If DefaultSetting21 = 0 Then DefaultSetting21 = 70
+            If DefaultSetting22 = 0 Then DefaultSetting22 = 71
+            If DefaultSetting23 = 0 Then DefaultSetting23 = 72
+            If DefaultSetting24 = 0 Then DefaultSetting24 = 73
 
-            If DefaultSetting25 = 0 Then DefaultSetting25 = CInt(74)
-            If DefaultSetting26 = 0 Then DefaultSetting26 = CInt(75)
-            If DefaultSetting27 = 0 Then DefaultSetting27 = CInt(23)
-            If DefaultSetting28 = 0 Then DefaultSetting28 = CInt(24)
+            If DefaultSetting25 = 0 Then DefaultSetting25 = 74
+            If DefaultSetting26 = 0 Then DefaultSetting26 = 75
+            If DefaultSetting27 = 0 Then DefaultSetting27 = 23
+            If DefaultSetting28 = 0 Then DefaultSetting28 = 24
 
-            If DefaultSetting29 = 0 Then DefaultSetting29 = CInt(62)
-            If DefaultSetting30 = 0 Then DefaultSetting30 = CInt(63)
-            If DefaultSetting31 = 0 Then DefaultSetting31 = CInt(64)
-            If ApplyIndex = 0 Then ApplyIndex = CInt(17)
+            If DefaultSetting29 = 0 Then DefaultSetting29 = 62
+            If DefaultSetting30 = 0 Then DefaultSetting30 = 63
+            If DefaultSetting31 = 0 Then DefaultSetting31 = 64
+            If ApplyIndex = 0 Then ApplyIndex = 17
 
-            If CancelIndex = 0 Then CancelIndex = CInt(25)
-            If DefaultSetting34 = 0 Then DefaultSetting34 = CInt(52)
-            If DefaultSetting35 = 0 Then DefaultSetting35 = CInt(53)
-            If DefaultSetting36 = 0 Then DefaultSetting36 = CInt(54)
+            If CancelIndex = 0 Then CancelIndex = 25
+            If DefaultSetting34 = 0 Then DefaultSetting34 = 52
+            If DefaultSetting35 = 0 Then DefaultSetting35 = 53
+            If DefaultSetting36 = 0 Then DefaultSetting36 = 54
 
-            If DefaultSetting37 = 0 Then DefaultSetting37 = CInt(55)
-            If DefaultSetting38 = 0 Then DefaultSetting38 = CInt(76)
-            If DefaultSetting39 = 0 Then DefaultSetting39 = CInt(77)
-            If DefaultSetting40 = 0 Then DefaultSetting40 = CInt(78)
+            If DefaultSetting37 = 0 Then DefaultSetting37 = 55
+            If DefaultSetting38 = 0 Then DefaultSetting38 = 76
+            If DefaultSetting39 = 0 Then DefaultSetting39 = 77
+            If DefaultSetting40 = 0 Then DefaultSetting40 = 78
 
-            If DefaultSetting41 = 0 Then DefaultSetting41 = CInt(79)
-            If DefaultSetting42 = 0 Then DefaultSetting42 = CInt(86)
-            If DefaultSetting43 = 0 Then DefaultSetting43 = CInt(87)
+            If DefaultSetting41 = 0 Then DefaultSetting41 = 79
+            If DefaultSetting42 = 0 Then DefaultSetting42 = 86
+            If DefaultSetting43 = 0 Then DefaultSetting43 = 87
 
         End Sub
 
@@ -170,28 +170,28 @@ Partial Module LabelLayout
                 Case -1, 0
                     PlotOffset = level
                     Bottom = level
-                    Direction = CInt(0)
+                    Direction = 0
                 Case -3, -2
                     PlotOffset = level - 1
                     Bottom = level - 2
-                    Direction = CInt(-1)
+                    Direction = -1
                 Case -4
                     PlotOffset = level - 2
                     Bottom = level - 2
-                    Direction = CInt(-2)
+                    Direction = -2
                 Case -5
                     PlotOffset = level - 2
                     Bottom = level - 2
-                    Direction = CInt(-3)
+                    Direction = -3
                 Case -7, -6
                     PlotOffset = level - 3
                     Bottom = level - 3
-                    Direction = CInt(-4)
+                    Direction = -4
                 ' Every level of -8 or below lands here, so deeper levels all step down by 4.
                 Case Else
                     PlotOffset = level - 4
                     Bottom = level - 4
-                    Direction = CInt(-5)
+                    Direction = -5
             End Select
 
             Pivot = level
