@@ -6,44 +6,44 @@ Imports System.IO
 
 Partial Module LabelLayout
 
-    Public Sub AddRecentFile(ByVal d$, ByVal e%)
-        Dim f As Integer, g As Integer, i As Integer, j$()
+    Public Sub AddRecentFile(ByVal filePath$, ByVal panelIndex%)
+        Dim foundSlot As Integer, slot As Integer, fileCount As Integer, files$()
         ' Keeps the last 20 recently opened files, newest first.
-        If d <= "" Then Exit Sub
-        If FileChecker.FileExists(d) = 0 Then Exit Sub
-        ReDim j(0) ' Gets redimmed later.
-        ListPanelFiles(i, j, e)
+        If filePath <= "" Then Exit Sub
+        If FileChecker.FileExists(filePath) = 0 Then Exit Sub
+        ReDim files(0) ' Gets redimmed later.
+        ListPanelFiles(fileCount, files, panelIndex)
         ' Determine if this file is already in the keyfile;
         ' and find the order if it is.
-        f = 0
+        foundSlot = 0
         ' Matching ignores case, and if a name appears twice the later slot wins.
-        For g = 1 To i
-            If UCase(j(g)) = UCase(d) Then f = g
+        For slot = 1 To fileCount
+            If UCase(files(slot)) = UCase(filePath) Then foundSlot = slot
         Next
-        Select Case f
+        Select Case foundSlot
             Case 0
                 ' New file. Move everything down a slot
-                For g = 20 To 2 Step -1
-                    ' Slot 20 is overwritten, so j must reach index 20 after ListPanelFiles.
-                    j(g) = j(g - 1)
+                For slot = 20 To 2 Step -1
+                    ' Slot 20 is overwritten, so files must reach index 20 after ListPanelFiles.
+                    files(slot) = files(slot - 1)
                 Next
-                j(1) = d
-                i = i + 1
+                files(1) = filePath
+                fileCount = fileCount + 1
             Case Else
                 ' In the file list, but not on top. Move down until we get to the original
-                For g = f To 2 Step -1
-                    j(g) = j(g - 1)
+                For slot = foundSlot To 2 Step -1
+                    files(slot) = files(slot - 1)
                 Next
-                j(1) = d
+                files(1) = filePath
         End Select
-        ' A new file added to a full list makes i 21; this drops the oldest entry.
-        If i > 20 Then i = 20 ' never keep a list more than 20 long.
-        IniFile.WriteKey(IniFile.IniSections.MRU, ResourceStrings.Lookup(319988) & e, ResourceStrings.Lookup(319997), CStr(i), True)
-        For g = 1 To i
-            IniFile.WriteKey(IniFile.IniSections.MRU, ResourceStrings.Lookup(319988) & e, ResourceStrings.Lookup(105664) & g, j(g), True)
-        Next g
-        ApplyFileLabels(i, j, e)
-        Array.Clear(j, 0, j.Length)
+        ' A new file added to a full list makes fileCount 21; this drops the oldest entry.
+        If fileCount > 20 Then fileCount = 20 ' never keep a list more than 20 long.
+        IniFile.WriteKey(IniFile.IniSections.MRU, ResourceStrings.Lookup(319988) & panelIndex, ResourceStrings.Lookup(319997), CStr(fileCount), True)
+        For slot = 1 To fileCount
+            IniFile.WriteKey(IniFile.IniSections.MRU, ResourceStrings.Lookup(319988) & panelIndex, ResourceStrings.Lookup(105664) & slot, files(slot), True)
+        Next slot
+        ApplyFileLabels(fileCount, files, panelIndex)
+        Array.Clear(files, 0, files.Length)
     End Sub
 
     Public Sub CopyPanelValues(ByRef d() As SharedTypes.PanelObjType, ByRef e%, ByRef g As System.Windows.Forms.Form, ByVal i%)
