@@ -2,26 +2,27 @@ Imports PASS_15.Enums
 
 Module LayoutBuilder4
     ''' <summary>
-    ''' Fills one input screen for procedure code d. It sets the title e and the highest slot index
-    ''' g, reallocates i to hold slots 0 to g, and adds each item to j while storing what it returns
-    ''' in its own slot of i. If d matches no branch, e, g, i and j are left exactly as passed in.
+    ''' Fills one input screen for procedure code procedureId. It sets title and the highest slot
+    ''' index lastIndex, reallocates i to hold slots 0 to lastIndex, and adds each item to j while
+    ''' storing what it returns in its own slot of i. If procedureId matches no branch, title,
+    ''' lastIndex, i and j are left exactly as passed in.
     ''' </summary>
-    Public Sub BuildLayout(ByRef d As Integer, ByRef e As String, ByRef g As Integer, ByRef i() As String, ByRef j As LabelLayout.PanelState)
+    Public Sub BuildLayout(ByRef procedureId As Integer, ByRef title As String, ByRef lastIndex As Integer, ByRef i() As String, ByRef j As LabelLayout.PanelState)
         Dim k As String, m As String, o As String, r As String, x As String, y As String
         Dim scope As LabelLayout.EntryScope
         Dim rowIds1 As LabelLayout.ControlIds, rowIds2 As LabelLayout.ControlIds, rowIds3 As LabelLayout.ControlIds
         ' Every branch follows the same order: title, slot count, ReDim, header row, inputs, text
         ' outputs, then plot options. The slot numbers for the shared sections (18, 19, 90, 296
         ' and others) are kept the same from branch to branch.
-        If d = 157 Then
+        If procedureId = 157 Then
 
-            e = Lookup(608139)
-            ' g is the highest slot index, not a count. ReDim i(307) gives 308 slots (0 to 307),
+            title = Lookup(608139)
+            ' lastIndex is the highest slot index, not a count. ReDim i(307) gives 308 slots (0 to 307),
             ' and slot 0 is never filled in any branch.
-            g = 307
+            lastIndex = 307
             ' ReDim without Preserve replaces the caller's array, because i is ByRef. Earlier
             ' contents of i are dropped, so this must run before any slot is assigned.
-            ReDim i(g)
+            ReDim i(lastIndex)
 
             j.Add(222, 270, True)
             i(1) = j.BuildRow(1, 662, j.NormalizeSelection(Lookup(675277), ""))
@@ -42,7 +43,7 @@ Module LayoutBuilder4
 
             i(5) = j.AddRangeInput(_RangeType.AtLeastOne, Lookup(255454), Lookup(323363), 351, 1447) 'N
 
-            ' Slot 307 is the last one that ReDim i(307) allows. Any slot above g here would throw
+            ' Slot 307 is the last one that ReDim i(307) allows. Any slot above lastIndex here would throw
             ' IndexOutOfRangeException.
             i(307) = j.BuildHeading(Lookup(54308)) 'N per group
 
@@ -127,12 +128,12 @@ Module LayoutBuilder4
             i(151) = j.AddControl(_ButtonType.ComboBox2, Lookup(676442), Lookup(676463))
             i(152) = j.AddControl(_ButtonType.ComboBox2, Lookup(676490), Lookup(676511))
 
-        ElseIf d = 169 Then
+        ElseIf procedureId = 169 Then
 
-            e = Lookup(676536)
-            ' g = 444 because this branch uses slots up to 442 (for example 413, 429, 430, 442).
-            g = 444
-            ReDim i(g)
+            title = Lookup(676536)
+            ' lastIndex = 444 because this branch uses slots up to 442 (for example 413, 429, 430, 442).
+            lastIndex = 444
+            ReDim i(lastIndex)
 
             ' Code 297 reuses this title lookup and most of this study-information layout with the
             ' same slot numbers.
@@ -300,13 +301,13 @@ Module LayoutBuilder4
             i(151) = j.AddControl(_ButtonType.ComboBox2, Lookup(678197), Lookup(559413))
             i(155) = j.AddControl(_ButtonType.ComboBox2, Lookup(564890), Lookup(559391))
 
-        ElseIf d = 297 Then
+        ElseIf procedureId = 297 Then
 
             ' Same title lookup as code 169.
-            e = Lookup(676536)
-            g = 314
-            ' g = 314 because slot 314 (the sub-heading after PopState) is the highest used.
-            ReDim i(g)
+            title = Lookup(676536)
+            lastIndex = 314
+            ' lastIndex = 314 because slot 314 (the sub-heading after PopState) is the highest used.
+            ReDim i(lastIndex)
 
             j.Add(274, 270, True)
 
@@ -400,12 +401,12 @@ Module LayoutBuilder4
             i(151) = j.AddControl(_ButtonType.ComboBox2, Lookup(678197), Lookup(559413))
             i(155) = j.AddControl(_ButtonType.ComboBox2, Lookup(564890), Lookup(559391))
 
-        ElseIf d = 366 Then
+        ElseIf procedureId = 366 Then
 
             ' Codes 254 and 255 share this title lookup.
-            e = Lookup(596287)
-            g = 310
-            ReDim i(g)
+            title = Lookup(596287)
+            lastIndex = 310
+            ReDim i(lastIndex)
 
             ' This is the four-argument form of j.Add with an extra -2. Codes 415 to 417 use -5 in
             ' the same position.
@@ -528,14 +529,14 @@ Module LayoutBuilder4
             i(152) = j.AddControl(_ButtonType.ComboBox2, Lookup(587033), Lookup(94132))
             i(178) = j.AddControl(_ButtonType.ComboBox2, Lookup(619525), Lookup(619194))
 
-        ElseIf d = 415 Or d = 416 Or d = 417 Then
-            e = Lookup(608139)
-            g = 310
-            ReDim i(g)
+        ElseIf procedureId = 415 Or procedureId = 416 Or procedureId = 417 Then
+            title = Lookup(608139)
+            lastIndex = 310
+            ReDim i(lastIndex)
             ' The -5 argument differs from the -2 used by code 366.
             j.Add(290, 275, -5, True)
-            ' d can only be 415, 416 or 417 here, so exactly one case runs and i(1) is always set.
-            Select Case d
+            ' procedureId can only be 415, 416 or 417 here, so exactly one case runs and i(1) is always set.
+            Select Case procedureId
                 Case 415
                     i(1) = j.BuildRow(0, 2389, j.NormalizeSelection(Lookup(678776), ""), 260)
                 Case 416
@@ -545,7 +546,7 @@ Module LayoutBuilder4
             End Select
 
             i(294) = j.BuildHeading(Lookup(229646))
-            Select Case d
+            Select Case procedureId
                 Case 415
                     ' Each code gets its own pair of ids. Code 417 reuses the last lookup that
                     ' code 366 passes at slot 7.
@@ -589,7 +590,7 @@ Module LayoutBuilder4
             i(296) = j.BuildHeading(Lookup(559948))
             ' The study-information inputs differ per code. Only 415 and 416 add a tool button at
             ' slot 164.
-            Select Case d
+            Select Case procedureId
                 Case 415
                     i(164) = j.AddToolButton(_ToolButton.OddsRatio)
                     i(31) = j.AddDropDown(_ButtonType.ListBox, Lookup(585584), 0, 2326, 3764, Lookup(680845), 110)
@@ -664,7 +665,7 @@ Module LayoutBuilder4
 
             ' Code 416 fills slot 32 instead of 43. Slot 44 is filled for every code, with a
             ' different id each time.
-            Select Case d
+            Select Case procedureId
                 Case 415
                     i(43) = j.AddDropDown(_ButtonType.ListBox, Lookup(683055), 0, 2386, 1394)
                     i(44) = j.AddDropDown(_ButtonType.ListBox, Lookup(683114), 0, 2385, 1395)
@@ -684,7 +685,7 @@ Module LayoutBuilder4
             ' three controls in order. For 415, these are 1400, 1401 and 1402.
             Dim lst() As Integer
             ReDim lst(3)
-            Select Case d
+            Select Case procedureId
                 Case 415
                     lst(1) = 1400
                     lst(2) = 1401
@@ -732,7 +733,7 @@ Module LayoutBuilder4
             i(301) = j.BuildHeading(Lookup(563854)) 'Label Edits 
             i(20) = j.AddControl(_ButtonType.ListBox, Lookup(619080), Lookup(559391))
             i(100) = j.AddControl(_ButtonType.ListBox, Lookup(563923), Lookup(559413))
-            Select Case d
+            Select Case procedureId
                 Case 415
                     i(22) = j.AddControl(_ButtonType.ListBox, Lookup(619101), Lookup(619122))
                     i(46) = j.AddControl(_ButtonType.ListBox, Lookup(619101), Lookup(664821))
@@ -749,10 +750,10 @@ Module LayoutBuilder4
             i(302) = j.BuildHeading(Lookup(564143))
             i(13) = j.AddControl(_ButtonType.TextBox2, Lookup(564164), Lookup(564175), 510, 0, 80)
 
-            ' d is limited to 415, 416 or 417 by the enclosing ElseIf, so lw1 is always set before
+            ' procedureId is limited to 415, 416 or 417 by the enclosing ElseIf, so lw1 is always set before
             ' AddStandardRow uses it.
             Dim lw1 As Integer
-            Select Case d
+            Select Case procedureId
                 Case 415
                     lw1 = 2402
                 Case 416
@@ -765,7 +766,7 @@ Module LayoutBuilder4
             j.Add(170, 150)
             i(18) = j.BuildHeading(Lookup(564322))
             ' Code 415 gets a first bound of 180. Codes 416 and 417 both get 160.
-            Select Case d
+            Select Case procedureId
                 Case 415
                     j.SetBounds(180, 60)
                 Case 416
@@ -777,7 +778,7 @@ Module LayoutBuilder4
             i(105) = j.AddControl(_ButtonType.ListBox, Lookup(564426), Lookup(559413))
             ' The same per-code label pairs as slots 22 and 46 above. Keep both Select blocks in
             ' step.
-            Select Case d
+            Select Case procedureId
                 Case 415
                     i(106) = j.AddControl(_ButtonType.ListBox, Lookup(564405), Lookup(619122))
                     i(107) = j.AddControl(_ButtonType.ListBox, Lookup(564405), Lookup(664821))
@@ -814,7 +815,7 @@ Module LayoutBuilder4
             ' SetRange takes 350 here, where the other codes use 290 or 325.
             j.SetRange(350, 45, 140)
             ' Code 415 alone fills slot 159.
-            Select Case d
+            Select Case procedureId
                 Case 415
                     i(151) = j.AddControl(_ButtonType.ComboBox2, Lookup(586910), Lookup(94125))
                     i(152) = j.AddControl(_ButtonType.ComboBox2, Lookup(587033), Lookup(94132))
@@ -840,12 +841,12 @@ Module LayoutBuilder4
             i(162) = j.AddControl(_ButtonType.ComboBox2, Lookup(616326), Lookup(616351))
 
 
-        ElseIf d = 254 Then
+        ElseIf procedureId = 254 Then
 
-            ' This branch uses g = 303 because slot 302 is its highest.
-            e = Lookup(596287)
-            g = 303
-            ReDim i(g)
+            ' This branch uses lastIndex = 303 because slot 302 is its highest.
+            title = Lookup(596287)
+            lastIndex = 303
+            ReDim i(lastIndex)
 
             j.Add(198, 270, True)
             i(1) = j.BuildRow(6, 990, j.NormalizeSelection(Lookup(684741), ""), 160)
@@ -922,11 +923,11 @@ Module LayoutBuilder4
             i(151) = j.AddControl(_ButtonType.ComboBox2, Lookup(685158), Lookup(685183))
             i(152) = j.AddControl(_ButtonType.ComboBox2, Lookup(685218), Lookup(685243))
 
-        ElseIf d = 255 Then
-            ' g = 309 because slot 309, the last sub-heading, is the highest used.
-            e = Lookup(596287)
-            g = 309
-            ReDim i(g)
+        ElseIf procedureId = 255 Then
+            ' lastIndex = 309 because slot 309, the last sub-heading, is the highest used.
+            title = Lookup(596287)
+            lastIndex = 309
+            ReDim i(lastIndex)
 
             j.Add(229, 270, True)
             i(1) = j.BuildRow(4, 999, j.NormalizeSelection(Lookup(685278), ""), 170)

@@ -2,12 +2,13 @@ Imports PASS_15.Enums
 
 Module LayoutTexts
     ''' <summary>
-    ''' Fills the dialog for procedure bb. It writes the window title into tt, the highest slot
-    ''' index into s, and one built entry into each slot of fv that the procedure uses. Only bb
-    ''' values 6 to 11 and 322 write tt, s or fv. Any other bb leaves all three as the caller passed
-    ''' them and adds nothing to c. bb itself is never changed, even though it is passed ByRef.
+    ''' Fills the dialog for procedureId. It writes the window title into title, the highest slot
+    ''' index into lastIndex, and one built entry into each slot of fv that the procedure uses. Only
+    ''' procedureId values 6 to 11 and 322 write title, lastIndex or fv. Any other procedureId leaves
+    ''' all three as the caller passed them and adds nothing to c. procedureId itself is never
+    ''' changed, even though it is passed ByRef.
     ''' </summary>
-    Public Sub PopulateLayoutStage(ByRef bb%, ByRef tt$, ByRef s%, ByRef fv$(), ByRef c As LabelLayout.PanelState)
+    Public Sub PopulateLayoutStage(ByRef procedureId%, ByRef title$, ByRef lastIndex%, ByRef fv$(), ByRef c As LabelLayout.PanelState)
 
 
         ' Scratch strings for option lists built from several lookups. Each join lists only parts
@@ -19,16 +20,16 @@ Module LayoutTexts
         ' Case 322 reuses most of the 10 and 11 slots but fills them with option and linked
         ' buttons and literal defaults. A slot number can hold a different control from one layout
         ' to the next, so code that reads fv must follow the map of the case that built it.
-        Select Case bb
+        Select Case procedureId
             Case 6
                 ' Every case sets the same title lookup, 596287. Only the fields differ from case
                 ' to case.
-                tt = ResourceStrings.Lookup(596287)
-                s = 315
-                ' ReDim without Preserve throws away whatever fv held and gives slots 0 to s, here
-                ' 0 to 315. The highest slot written in this case is 314, so s must not drop below
+                title = ResourceStrings.Lookup(596287)
+                lastIndex = 315
+                ' ReDim without Preserve throws away whatever fv held and gives slots 0 to lastIndex,
+                ' here 0 to 315. The highest slot written in this case is 314, so lastIndex must not drop below
                 ' that. Slot 0 and every slot not assigned below stay Nothing.
-                ReDim fv(s)
+                ReDim fv(lastIndex)
                 c.Add(273, 270, True)
                 ' In cases 6 to 9, the id given to BuildRow is one less than the id given to
                 ' AddStandardRow further down. The pairs are 1501/1502, 1512/1513, 1514/1515 and
@@ -122,10 +123,10 @@ Module LayoutTexts
                 ' fv(309) is built only in cases 6 and 8. Cases 7 and 9 stop at fv(154).
                 fv(309) = c.Add_Button(_ButtonType.ComboBox2, ResourceStrings.Lookup(723625), ResourceStrings.Lookup(722767))
             Case 7
-                tt = ResourceStrings.Lookup(596287)
-                s = 309
-                ' s is 309 but the highest slot written is 307, so slots 308 and 309 stay Nothing.
-                ReDim fv(s)
+                title = ResourceStrings.Lookup(596287)
+                lastIndex = 309
+                ' lastIndex is 309 but the highest slot written is 307, so slots 308 and 309 stay Nothing.
+                ReDim fv(lastIndex)
                 c.Add(199, 270, True)
                 fv(1) = c.BuildRow(2, 1512, c.NormalizeSelection(ResourceStrings.Lookup(723666), ""))
 
@@ -187,9 +188,9 @@ Module LayoutTexts
                 fv(151) = c.Add_Button(_ButtonType.ComboBox2, ResourceStrings.Lookup(723516), ResourceStrings.Lookup(723565))
                 fv(154) = c.Add_Button(_ButtonType.ComboBox2, ResourceStrings.Lookup(723602), ResourceStrings.Lookup(658192))
             Case 8
-                tt = ResourceStrings.Lookup(596287)
-                s = 315
-                ReDim fv(s)
+                title = ResourceStrings.Lookup(596287)
+                lastIndex = 315
+                ReDim fv(lastIndex)
                 c.Add(285, 270, True)
                 ' Cases 8 and 9 pass a fourth argument, 220, which cases 6 and 7 omit. Cases 10,
                 ' 11 and 322 pass 270.
@@ -259,10 +260,10 @@ Module LayoutTexts
                 fv(154) = c.Add_Button(_ButtonType.ComboBox2, ResourceStrings.Lookup(724306), ResourceStrings.Lookup(658192))
                 fv(309) = c.Add_Button(_ButtonType.ComboBox2, ResourceStrings.Lookup(723625), ResourceStrings.Lookup(722767))
             Case 9
-                tt = ResourceStrings.Lookup(596287)
-                s = 308
-                ' The highest slot written here is 307, one below s.
-                ReDim fv(s)
+                title = ResourceStrings.Lookup(596287)
+                lastIndex = 308
+                ' The highest slot written here is 307, one below lastIndex.
+                ReDim fv(lastIndex)
                 c.Add(260, 270, True)
                 fv(1) = c.BuildRow(2, 1520, c.NormalizeSelection(ResourceStrings.Lookup(723666), ""), 220)
                 fv(304) = c.BuildHeading(ResourceStrings.Lookup(722523))
@@ -321,11 +322,11 @@ Module LayoutTexts
                 fv(151) = c.Add_Button(_ButtonType.ComboBox2, ResourceStrings.Lookup(724257), ResourceStrings.Lookup(723565))
                 fv(154) = c.Add_Button(_ButtonType.ComboBox2, ResourceStrings.Lookup(724306), ResourceStrings.Lookup(658192))
             Case 10
-                tt = ResourceStrings.Lookup(596287)
-                ' fv(346) is assigned further down, so any s below 346 raises an
+                title = ResourceStrings.Lookup(596287)
+                ' fv(346) is assigned further down, so any lastIndex below 346 raises an
                 ' index-out-of-range exception at that assignment.
-                s = 346
-                ReDim fv(s)
+                lastIndex = 346
+                ReDim fv(lastIndex)
                 c.Add(273, 270, True)
                 part1 = ResourceStrings.Lookup(724329)
                 part2 = ResourceStrings.Lookup(291845)
@@ -491,11 +492,11 @@ Module LayoutTexts
                 fv(159) = c.Add_Button(_ButtonType.ComboBox2, ResourceStrings.Lookup(724257), ResourceStrings.Lookup(723565))
 
             Case 11
-                tt = ResourceStrings.Lookup(596287)
-                ' fv(342) is the highest slot written in this case, so s = 342 leaves no spare
+                title = ResourceStrings.Lookup(596287)
+                ' fv(342) is the highest slot written in this case, so lastIndex = 342 leaves no spare
                 ' slot.
-                s = 342
-                ReDim fv(s)
+                lastIndex = 342
+                ReDim fv(lastIndex)
                 c.Add(260, 270, True)
                 part1 = ResourceStrings.Lookup(724329)
                 part2 = ResourceStrings.Lookup(291845)
@@ -614,10 +615,10 @@ Module LayoutTexts
                 fv(159) = c.Add_Button(_ButtonType.ComboBox2, ResourceStrings.Lookup(724257), ResourceStrings.Lookup(723565))
 
             Case 322
-                tt = ResourceStrings.Lookup(596287)
-                ' fv(342) is the highest slot written in this case, so s cannot shrink.
-                s = 342
-                ReDim fv(s)
+                title = ResourceStrings.Lookup(596287)
+                ' fv(342) is the highest slot written in this case, so lastIndex cannot shrink.
+                lastIndex = 342
+                ReDim fv(lastIndex)
                 c.Add(180, 270, True)
                 part1 = ResourceStrings.Lookup(725099)
                 part2 = ResourceStrings.Lookup(291845)

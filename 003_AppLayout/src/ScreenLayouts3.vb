@@ -3,11 +3,11 @@ Imports PASS_15.Enums
 Friend Module ScreenLayouts3
 
     ''' <summary>
-    ''' Fills the title u, the highest control index vsLast and the control array v for the screen
-    ''' picked by j. Only j = 396 is handled. Any other value returns with u, vsLast and v left as
-    ''' the caller passed them.
+    ''' Fills title, the highest control index vsLast and the control array v for the screen
+    ''' picked by screenId. Only screenId = 396 is handled. Any other value returns with title,
+    ''' vsLast and v left as the caller passed them.
     ''' </summary>
-    Public Sub BuildFieldList(ByRef j As Integer, ByRef u As String, ByRef vsLast As Integer, ByRef v() As String, ByRef p As LabelLayout.PanelState)
+    Public Sub BuildFieldList(ByRef screenId As Integer, ByRef title As String, ByRef vsLast As Integer, ByRef v() As String, ByRef p As LabelLayout.PanelState)
 
         Dim ss As String
         Dim s1 As String
@@ -17,9 +17,9 @@ Friend Module ScreenLayouts3
         Dim s5 As String
         Dim tablerow As LabelLayout.ControlIds
 
-        Select Case j
+        Select Case screenId
             Case 396
-                u = ResourceStrings.Lookup(608139)
+                title = ResourceStrings.Lookup(608139)
                 vsLast = 450
                 ' ReDim without Preserve replaces the caller's array, so any earlier entries are
                 ' lost. The slots used below run from 1 to 430, all within 0..450. A new control
