@@ -4,11 +4,11 @@ Option Explicit On
 Partial Module LabelLayout
 
     ''' <summary>
-    ''' Builds the panel item array A for the screen chosen by Pass. After the loader call,
-    ''' Term1(0) is the first line and Term1(1) to Term1(n) hold one item each, so A(i) receives
+    ''' Builds the panel items for the screen chosen by Pass. After the loader call,
+    ''' Term1(0) is the first line and Term1(1) to Term1(n) hold one item each, so items(i) receives
     ''' item i. Lines too short to parse become entries with Type and Page -1.
     ''' </summary>
-    Public Sub BuildPanelObjects(ByRef Pass As Integer, ByRef n As Integer, ByRef A() As SharedTypes.PanelObjType, ByRef PanelName As String, ByRef Terms As PanelState)
+    Public Sub BuildPanelObjects(ByRef Pass As Integer, ByRef n As Integer, ByRef items() As SharedTypes.PanelObjType, ByRef PanelName As String, ByRef Terms As PanelState)
         Dim Width1 As Integer
         Dim Str1 As Integer
         Dim i, Num As Integer
@@ -160,12 +160,12 @@ Partial Module LabelLayout
         End Select
 
         If n > 0 Then
-            ' ReDim without Preserve drops whatever the caller passed in A. When n is 0 or
-            ' less, A is left as passed and the item loop does not run.
-            ReDim A(n) ' to store panel info
+            ' ReDim without Preserve drops whatever the caller passed in items. When n is 0 or
+            ' less, items is left as passed and the item loop does not run.
+            ReDim items(n) ' to store panel info
             ' Entry 0 is prepared like the others but holds no item; items run from 1 to n.
             For i = 0 To n
-                With A(i)
+                With items(i)
                     ' Parent gets slots 0 to 5 and ControlType slots 0 to 3. The branches use
                     ' ControlType(1) to (3), so no item may have more than three controls.
                     .MParent = 5
@@ -185,8 +185,8 @@ Partial Module LabelLayout
         For i = 1 To n
             ' These are set before the length check, so unused entries are also marked
             ' enabled.
-            A(i).Enabled = 1
-            A(i).Disabled = 0
+            items(i).Enabled = 1
+            items(i).Disabled = 0
             Num += 1
             ' Lines of zero or one character are not split and fall to the unused branch
             ' below.
@@ -194,10 +194,10 @@ Partial Module LabelLayout
                 ' A line starting with the looked-up marker loses its first four characters
                 ' before splitting. NewVersion ends as 1 on both paths.
                 If (Left(Term1(i), 4) = StringTable.Lookup(320070)) Then
-                    A(i).NewVersion = 1
+                    items(i).NewVersion = 1
                     Term1(i) = Right(Term1(i), Term1(i).Length - 4)
                 Else
-                    A(i).NewVersion = 1
+                    items(i).NewVersion = 1
                 End If
                 ' Discards the fields of the previous line before this line is split.
                 ReDim Term(1)
@@ -210,7 +210,7 @@ Partial Module LabelLayout
                 ' in the separator followed by " 3". Types 22 and 73 take Tag from other
                 ' fields and so carry no index suffix.
                 Term(8) = Term(8) & StringTable.Lookup(87131) & Str(i)
-                With A(i)
+                With items(i)
                     ' Most types use the same field positions: 1 tab index, 2 type, 3 page, 4
                     ' top, 5 left edge pair, 6 height, 7 size, 8 tag, 9 value, 10 caption.
                     ' Combo-style types (1, 4, 40, 41, 42, 43, 44, 70, 80, 81, 82, 83) put a
@@ -251,7 +251,7 @@ Partial Module LabelLayout
                             .Tag = Term(8)
                             .TabIndex = Term(1)
                             .D(0) = ReplaceSeparator(Term(9))
-                            If SpaceIdx > 10 Then Call ParameterParser.StoreReps(Term(11), i, A)
+                            If SpaceIdx > 10 Then Call ParameterParser.StoreReps(Term(11), i, items)
                         Case 1, 40
                             .Nd = 0
                             .NumControls = 1
@@ -265,14 +265,14 @@ Partial Module LabelLayout
                             .ComboList = CInt(NumericConverter.ParseNumber(Term(10)))
                             .D(0) = ReplaceSeparator(Term(9))
                             .LblCaption = Trim(Term(11))
-                            If SpaceIdx > 11 Then Call ParameterParser.StoreReps(Term(12), i, A)
+                            If SpaceIdx > 11 Then Call ParameterParser.StoreReps(Term(12), i, items)
                             If SpaceIdx > 12 Then
-                                Call ParameterParser.StoreTaggedReps(Term(13), A(i))
+                                Call ParameterParser.StoreTaggedReps(Term(13), items(i))
                             End If
                             ' Only types 1, 40, 4, 41 and 80 pass through UpdateTrialDisable.
                             ' Pass is cast to ProcedureId, so its number is read as a member
                             ' of that enum.
-                            Call UpdateTrialDisable(A(i), CType(Pass, PASS_15.Enums.ProcedureId))
+                            Call UpdateTrialDisable(items(i), CType(Pass, PASS_15.Enums.ProcedureId))
                         Case 2
                             .Nd = 0
                             .NumControls = 1
@@ -288,7 +288,7 @@ Partial Module LabelLayout
                             ' CInt on field 9 throws on empty or non-numeric text, and halves
                             ' round to even.
                             .D(0) = CInt(Term(9))
-                            If SpaceIdx > 10 Then Call ParameterParser.StoreReps(Term(11), i, A)
+                            If SpaceIdx > 10 Then Call ParameterParser.StoreReps(Term(11), i, items)
                         Case 25
                             .Nd = 0
                             .NumControls = 1
@@ -303,7 +303,7 @@ Partial Module LabelLayout
                             .TabIndex = Term(1)
                             ' Same conversion rule as type 2: field 9 must hold numeric text.
                             .D(0) = CInt(Term(9))
-                            If SpaceIdx > 10 Then Call ParameterParser.StoreReps(Term(11), i, A)
+                            If SpaceIdx > 10 Then Call ParameterParser.StoreReps(Term(11), i, items)
                         Case 3, 33
                             ' Types 3 and 33 differ only in the control type.
                             If .Type = 33 Then
@@ -323,7 +323,7 @@ Partial Module LabelLayout
                             .TabIndex = Term(1)
                             .D(0) = ReplaceSeparator(Term(9))
                             .LblCaption = Trim(Term(10))
-                            If SpaceIdx > 10 Then Call ParameterParser.StoreReps(Term(11), i, A)
+                            If SpaceIdx > 10 Then Call ParameterParser.StoreReps(Term(11), i, items)
                         Case 4, 41
                             .NumControls = 1
                             .ControlType(1) = 1
@@ -349,11 +349,11 @@ Partial Module LabelLayout
                             Else
                                 .InvisibleAllowed = 0
                             End If
-                            If SpaceIdx > 11 Then Call ParameterParser.StoreReps(Term(12), i, A)
+                            If SpaceIdx > 11 Then Call ParameterParser.StoreReps(Term(12), i, items)
                             If SpaceIdx > 12 Then
-                                Call ParameterParser.StoreTaggedReps(Term(13), A(i))
+                                Call ParameterParser.StoreTaggedReps(Term(13), items(i))
                             End If
-                            Call UpdateTrialDisable(A(i), CType(Pass, PASS_15.Enums.ProcedureId))
+                            Call UpdateTrialDisable(items(i), CType(Pass, PASS_15.Enums.ProcedureId))
                         Case 80
                             .NumControls = 2
                             .ControlType(1) = 19
@@ -376,11 +376,11 @@ Partial Module LabelLayout
                             Else
                                 .InvisibleAllowed = 0
                             End If
-                            If SpaceIdx > 11 Then Call ParameterParser.StoreReps(Term(12), i, A)
+                            If SpaceIdx > 11 Then Call ParameterParser.StoreReps(Term(12), i, items)
                             If SpaceIdx > 12 Then
-                                Call ParameterParser.StoreTaggedReps(Term(13), A(i))
+                                Call ParameterParser.StoreTaggedReps(Term(13), items(i))
                             End If
-                            Call UpdateTrialDisable(A(i), CType(Pass, PASS_15.Enums.ProcedureId))
+                            Call UpdateTrialDisable(items(i), CType(Pass, PASS_15.Enums.ProcedureId))
                         Case 83
                             .NumControls = 2
                             .ControlType(1) = 19
@@ -411,9 +411,9 @@ Partial Module LabelLayout
                             Else
                                 .InvisibleAllowed = 0
                             End If
-                            If SpaceIdx > 11 Then Call ParameterParser.StoreReps(Term(12), i, A)
+                            If SpaceIdx > 11 Then Call ParameterParser.StoreReps(Term(12), i, items)
                             If SpaceIdx > 12 Then
-                                Call ParameterParser.StoreTaggedReps(Term(13), A(i))
+                                Call ParameterParser.StoreTaggedReps(Term(13), items(i))
                             End If
                         Case 45
                             .NumControls = 2
@@ -442,9 +442,9 @@ Partial Module LabelLayout
                             End If
                             ' Optional fields start at 14 here, because fields 11 to 13 hold
                             ' the caption choice.
-                            If SpaceIdx > 13 Then Call ParameterParser.StoreReps(Term(14), i, A)
+                            If SpaceIdx > 13 Then Call ParameterParser.StoreReps(Term(14), i, items)
                             If SpaceIdx > 14 Then
-                                Call ParameterParser.StoreTaggedReps(Term(15), A(i))
+                                Call ParameterParser.StoreTaggedReps(Term(15), items(i))
                             End If
                         Case 5, 13, 31, 49
                             If .Type = 13 Then
@@ -488,9 +488,9 @@ Partial Module LabelLayout
                                 .D(5) = Term(15)
                                 ' Type 13 uses fields 11 to 15 for values, so its optional
                                 ' field moves to 16, while the other types read it from 11.
-                                If SpaceIdx > 15 Then Call ParameterParser.StoreReps(Term(16), i, A)
+                                If SpaceIdx > 15 Then Call ParameterParser.StoreReps(Term(16), i, items)
                             Else
-                                If SpaceIdx > 10 Then Call ParameterParser.StoreReps(Term(11), i, A)
+                                If SpaceIdx > 10 Then Call ParameterParser.StoreReps(Term(11), i, items)
                             End If
                         Case 6, 72
                             .NumControls = 1
@@ -538,7 +538,7 @@ Partial Module LabelLayout
                             ' Field 14 replaces the LblWidth that ParseSize just set.
                             .LblWidth = CInt(Term(14))
                             .LblCaption = Trim(Term(10))
-                            If SpaceIdx > 14 Then Call ParameterParser.StoreReps(Term(15), i, A)
+                            If SpaceIdx > 14 Then Call ParameterParser.StoreReps(Term(15), i, items)
                         Case 8, 9, 10, 11, 12
                             .NumControls = 2
                             .ControlType(1) = 4
@@ -554,7 +554,7 @@ Partial Module LabelLayout
                             .D(0) = ReplaceSeparator(Term(9))
                             'there is always a text description to go with these checkboxes
                             .LblCaption = Trim(Term(10))
-                            If SpaceIdx > 10 Then Call ParameterParser.StoreReps(Term(11), i, A)
+                            If SpaceIdx > 10 Then Call ParameterParser.StoreReps(Term(11), i, items)
                         Case 14, 21, 23, 35
                             If .Type = 35 Then
                                 .NumControls = 1
@@ -585,7 +585,7 @@ Partial Module LabelLayout
                             .D(2) = Term(12)
                             .D(3) = Term(13)
                             Num += 1
-                            If SpaceIdx > 13 Then Call ParameterParser.StoreReps(Term(14), i, A)
+                            If SpaceIdx > 13 Then Call ParameterParser.StoreReps(Term(14), i, items)
                         Case 15
                             .NumControls = 2
                             .ControlType(1) = 4
@@ -605,7 +605,7 @@ Partial Module LabelLayout
                             .D(3) = Term(13)
                             .D(4) = Term(14)
                             .D(5) = Term(15)
-                            If SpaceIdx > 15 Then Call ParameterParser.StoreReps(Term(16), i, A)
+                            If SpaceIdx > 15 Then Call ParameterParser.StoreReps(Term(16), i, items)
                         Case 16
                             .NumControls = 2
                             .ControlType(1) = 10
@@ -626,7 +626,7 @@ Partial Module LabelLayout
                             .D(4) = Term(14)
                             .D(5) = Term(15)
                             Num += 1
-                            If SpaceIdx > 15 Then Call ParameterParser.StoreReps(Term(16), i, A)
+                            If SpaceIdx > 15 Then Call ParameterParser.StoreReps(Term(16), i, items)
                         Case 17
                             .NumControls = 2
                             .ControlType(1) = 9
@@ -648,7 +648,7 @@ Partial Module LabelLayout
                             .D(5) = Term(15)    'scale 2 value
                             .D(6) = Term(16)
                             .D(7) = Term(17)
-                            If SpaceIdx > 17 Then Call ParameterParser.StoreReps(Term(18), i, A)
+                            If SpaceIdx > 17 Then Call ParameterParser.StoreReps(Term(18), i, items)
                         Case 18
                             .NumControls = 2
                             .ControlType(1) = 10
@@ -666,7 +666,7 @@ Partial Module LabelLayout
                             .D(1) = Term(11)
                             .D(2) = Term(12)
                             Num += 1
-                            If SpaceIdx > 12 Then Call ParameterParser.StoreReps(Term(13), i, A)
+                            If SpaceIdx > 12 Then Call ParameterParser.StoreReps(Term(13), i, items)
                         Case 19
                             .NumControls = 2
                             .ControlType(1) = 10
@@ -686,7 +686,7 @@ Partial Module LabelLayout
                             .D(3) = Term(13)
                             .D(4) = Term(14)
                             Num += 1
-                            If SpaceIdx > 14 Then Call ParameterParser.StoreReps(Term(15), i, A)
+                            If SpaceIdx > 14 Then Call ParameterParser.StoreReps(Term(15), i, items)
                         Case 20, 34
                             If .Type = 20 Then
                                 .NumControls = 2
@@ -707,7 +707,7 @@ Partial Module LabelLayout
                             .TabIndex = Term(1)
                             .D(0) = CType(ReplaceSeparator(Term(9)), String)
                             Num += 1
-                            If SpaceIdx > 10 Then Call ParameterParser.StoreReps(Term(11), i, A)
+                            If SpaceIdx > 10 Then Call ParameterParser.StoreReps(Term(11), i, items)
                         Case 22
                             .NumControls = 0
                             .Nd = 1
@@ -765,7 +765,7 @@ Partial Module LabelLayout
                             .D(0) = ReplaceSeparator(Term(9))
                             .LblCaption = Trim(Term(10))
                             .D(1) = Term(11)
-                            If SpaceIdx > 11 Then Call ParameterParser.StoreReps(Term(12), i, A)
+                            If SpaceIdx > 11 Then Call ParameterParser.StoreReps(Term(12), i, items)
                         Case 36
                             .NumControls = 1
                             .ControlType(1) = 12
@@ -819,7 +819,7 @@ Partial Module LabelLayout
                             .TabIndex = Term(1)
                             .D(0) = Term(9)
                             .D(1) = CType(ReplaceSeparator(Term(11)), String)
-                            If SpaceIdx > 11 Then Call ParameterParser.StoreReps(Term(12), i, A)
+                            If SpaceIdx > 11 Then Call ParameterParser.StoreReps(Term(12), i, items)
                             Num += 1
                         Case 39
                             .NumControls = 2
@@ -841,7 +841,7 @@ Partial Module LabelLayout
                             For j = 0 To .Nd
                                 .D(j) = Term(j + 10)
                             Next j
-                            If SpaceIdx > .Nd + 10 Then Call ParameterParser.StoreReps(Term(.Nd + 10 + 1), i, A)
+                            If SpaceIdx > .Nd + 10 Then Call ParameterParser.StoreReps(Term(.Nd + 10 + 1), i, items)
                         Case 42
                             .Nd = 0
                             .NumControls = 1
@@ -856,7 +856,7 @@ Partial Module LabelLayout
                             .ComboList = CInt(NumericConverter.ParseNumber(Term(10)))
                             .D(0) = ReplaceSeparator(Term(9))
                             .LblCaption = Trim(Term(11))
-                            If SpaceIdx > 11 Then Call ParameterParser.StoreReps(Term(12), i, A)
+                            If SpaceIdx > 11 Then Call ParameterParser.StoreReps(Term(12), i, items)
                         Case 70 'same as 42 (combo) but used on dashboards
                             .Nd = 0
                             .NumControls = 1
@@ -871,7 +871,7 @@ Partial Module LabelLayout
                             .ComboList = CInt(NumericConverter.ParseNumber(Term(10)))
                             .D(0) = ReplaceSeparator(Term(9))
                             .LblCaption = Trim(Term(11))
-                            If SpaceIdx > 11 Then Call ParameterParser.StoreReps(Term(12), i, A)
+                            If SpaceIdx > 11 Then Call ParameterParser.StoreReps(Term(12), i, items)
                         Case 43, 44
                             .NumControls = 3
                             .ControlType(1) = 19
@@ -887,9 +887,9 @@ Partial Module LabelLayout
                             .ComboList = CInt(NumericConverter.ParseNumber(Term(10)))
                             .D(0) = ReplaceSeparator(Term(9))
                             .LblCaption = Trim(Term(11))
-                            If SpaceIdx > 11 Then Call ParameterParser.StoreReps(Term(12), i, A)
+                            If SpaceIdx > 11 Then Call ParameterParser.StoreReps(Term(12), i, items)
                             If SpaceIdx > 12 Then
-                                Call ParameterParser.StoreTaggedReps(Term(13), A(i))
+                                Call ParameterParser.StoreTaggedReps(Term(13), items(i))
                             End If
                         Case 81, 82
                             .NumControls = 2
@@ -905,9 +905,9 @@ Partial Module LabelLayout
                             .ComboList = CInt(NumericConverter.ParseNumber(Term(10)))
                             .D(0) = ReplaceSeparator(Term(9))
                             .LblCaption = Trim(Term(11))
-                            If SpaceIdx > 11 Then Call ParameterParser.StoreReps(Term(12), i, A)
+                            If SpaceIdx > 11 Then Call ParameterParser.StoreReps(Term(12), i, items)
                             If SpaceIdx > 12 Then
-                                Call ParameterParser.StoreTaggedReps(Term(13), A(i))
+                                Call ParameterParser.StoreTaggedReps(Term(13), items(i))
                             End If
                         Case 46, 47, 50, 61
                             .NumControls = 0
@@ -972,7 +972,7 @@ Partial Module LabelLayout
             Else
                 ' Unused entries get Type and Page -1 and one-slot V and D arrays, so D(0)
                 ' exists for every unused entry.
-                With A(i)
+                With items(i)
                     .Type = -1
                     .Page = -1
                     .Nd = 0
@@ -980,7 +980,7 @@ Partial Module LabelLayout
                 End With
             End If
         Next i
-        ' Term1 is released once every line has been copied into A.
+        ' Term1 is released once every line has been copied into items.
         Erase Term1
     End Sub
 End Module

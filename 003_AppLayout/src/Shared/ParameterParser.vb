@@ -15,29 +15,29 @@ Module ParameterParser
     ''' of item i gets each listed item as a child, and each child records i and o as a parent
     ''' (at most MParent parents).
     ''' </summary>
-    Public Sub StoreReps(ByVal text As String, ByVal i As Integer, ByRef A() As SharedTypes.PanelObjType)
+    Public Sub StoreReps(ByVal text As String, ByVal i As Integer, ByRef items() As SharedTypes.PanelObjType)
         Dim groups() As String = Nothing
         Dim groupCount As Integer = ColumnParser.SplitFields(Trim(text), StringTable.Lookup(34324), groups)
         Dim marker As String = StringTable.Lookup(220665)
         If groupCount = 0 Then Exit Sub
-        A(i).NChild = groupCount
-        ReDim A(i).ChildIndex(groupCount)
+        items(i).NChild = groupCount
+        ReDim items(i).ChildIndex(groupCount)
         For o As Integer = 1 To groupCount
             Dim values() As String = Nothing
             Dim valueCount As Integer = ColumnParser.SplitValues(groups(o), values)
-            ReDim A(i).ChildIndex(o).Item(valueCount)
+            ReDim items(i).ChildIndex(o).Item(valueCount)
             For k As Integer = 1 To valueCount
                 Dim item As String = values(k)
                 If marker <> "" AndAlso item.StartsWith(marker) Then item = item.Substring(marker.Length)
                 If Not IsNumeric(item) Then Continue For
                 Dim c As Integer = CInt(item)
-                If c < 1 OrElse c > UBound(A) Then Continue For
-                With A(i).ChildIndex(o)
+                If c < 1 OrElse c > UBound(items) Then Continue For
+                With items(i).ChildIndex(o)
                     .NItem += 1
                     .Item(.NItem).Index = CShort(c)
                     .Item(.NItem).Enabled = 1
                 End With
-                With A(c)
+                With items(c)
                     If .Parent Is Nothing Then ReDim .Parent(.MParent)
                     If .NParent < UBound(.Parent) Then
                         .NParent += 1
