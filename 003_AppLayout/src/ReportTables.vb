@@ -43,8 +43,7 @@ Module ReportTables
 
                 i(2) = c.AddComboBox(_ButtonType.ComboBox2, StringTable.Lookup(758273), StringTable.Lookup(9035), 350, 3551, TOP)
 
-                Dim tmp As String = c.NormalizeSelection(StringTable.Lookup(758308), "")
-                i(73) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(758363), 1, 2237, 3560, tmp, TOP)
+                i(73) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(758363), 1, 2237, 3560, c.NormalizeSelection(StringTable.Lookup(758308), ""), TOP)
 
                 ' Only combo boxes are added between Deactivate and Activate. Each one passes its
                 ' layout values explicitly, and Activate comes back before the next range box.
@@ -75,12 +74,10 @@ Module ReportTables
                 i(91) = c.BuildSubHeading(StringTable.Lookup(758812))
                 i(10) = c.AddToolButton(_ToolButton.StdDev)
 
-                Dim tmp5 As String = c.NormalizeSelection(StringTable.Lookup(758857), "")
-                i(121) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(758888), 0, 2247, 3570, tmp5, 0, 0, 0)
+                i(121) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(758888), 0, 2247, 3570, c.NormalizeSelection(StringTable.Lookup(758857), ""), 0, 0, 0)
                 i(122) = c.AddRangeBox(_RangeType.SD, StringTable.Lookup(631544), StringTable.Lookup(20279), 349, 3556, "", 0, 0, 0)
 
-                Dim tmp2 As String = c.NormalizeSelection(StringTable.Lookup(758943), "")
-                i(123) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(759022), 0, 2251, 3571, tmp2, TOP)
+                i(123) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(759022), 0, 2251, 3571, c.NormalizeSelection(StringTable.Lookup(758943), ""), TOP)
                 c.Deactivate()
                 ' These offsets are one larger than the run at i(74) to i(77). i(124) gets 299 and
                 ' 334, i(125) and i(127) get 102 at 332, and i(126) and i(128) get 100 at 493.
@@ -209,12 +206,10 @@ Module ReportTables
                 i(10) = c.AddToolButton(_ToolButton.StdDev)
                 Dim WIDTH1 As Integer = 95
 
-                Dim tmp2 As String = c.NormalizeSelection(StringTable.Lookup(758857), "")
-                i(121) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(758888), 0, 2247, 3570, tmp2, 0, 0, 0)
+                i(121) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(758888), 0, 2247, 3570, c.NormalizeSelection(StringTable.Lookup(758857), ""), 0, 0, 0)
                 i(122) = c.AddRangeBox(_RangeType.SD, StringTable.Lookup(631544), StringTable.Lookup(20279), 349, 3556, "", 0, 0, 0)
 
-                Dim tmp As String = c.NormalizeSelection(StringTable.Lookup(758943), "")
-                i(123) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(759022), 0, 2251, 3571, tmp, WIDTH1)
+                i(123) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(759022), 0, 2251, 3571, c.NormalizeSelection(StringTable.Lookup(758943), ""), WIDTH1)
 
                 c.Deactivate()
                 ' With WIDTH4 = 220, i(124) gets 250 and 362. i(125) and i(127) get 82 at 360, and
@@ -322,8 +317,7 @@ Module ReportTables
                 i(116) = c.BuildSubHeading(StringTable.Lookup(88284))
                 Dim WIDTH As Integer = 160
 
-                Dim tmp3 As String = c.NormalizeSelection(StringTable.Lookup(760103), "")
-                i(2) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(760158), 0, 2237, 3560, tmp3, TOP)
+                i(2) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(760158), 0, 2237, 3560, c.NormalizeSelection(StringTable.Lookup(760103), ""), TOP)
 
                 c.Deactivate()
                 ' With WIDTH = 160, i(6) gets 280 and 160 + 167 = 327. i(65) to i(68) then
@@ -342,12 +336,10 @@ Module ReportTables
                 i(41) = c.BuildSubHeading(StringTable.Lookup(758812))
                 i(42) = c.AddToolButton(_ToolButton.StdDev, 0, 1424)
 
-                Dim tmp5 As String = c.NormalizeSelection(StringTable.Lookup(760478), "")
-                i(43) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(758888), 0, 2247, 3570, tmp5, 0, 0, 0)
+                i(43) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(758888), 0, 2247, 3570, c.NormalizeSelection(StringTable.Lookup(760478), ""), 0, 0, 0)
                 i(44) = c.AddRangeBox(_RangeType.SD, StringTable.Lookup(631544), StringTable.Lookup(20279), 349, 3556, "", 0, 0, 0)
 
-                Dim tmp2 As String = c.NormalizeSelection(StringTable.Lookup(760497), "")
-                i(45) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(759022), 0, 2251, 3571, tmp2, TOP)
+                i(45) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(759022), 0, 2251, 3571, c.NormalizeSelection(StringTable.Lookup(760497), ""), TOP)
                 c.Deactivate()
 
                 ' These values match the run at i(6) and i(65) to i(68): 280 at 327, then 102 at
@@ -472,8 +464,7 @@ Module ReportTables
                 i(116) = c.BuildSubHeading(StringTable.Lookup(88284))
                 Dim WIDTH As Integer = 160
 
-                Dim tmp3 As String = c.NormalizeSelection(StringTable.Lookup(760103), "")
-                i(2) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(760158), 0, 2237, 3560, tmp3, TOP)
+                i(2) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(760158), 0, 2237, 3560, c.NormalizeSelection(StringTable.Lookup(760103), ""), TOP)
 
                 c.Deactivate()
                 i(6) = c.AddComboBox(_ButtonType.ComboBox2, StringTable.Lookup(760205), StringTable.Lookup(222935), 470, 3552, "", 280, WIDTH + 167, 1)
@@ -488,12 +479,10 @@ Module ReportTables
                 i(41) = c.BuildSubHeading(StringTable.Lookup(758812))
                 i(42) = c.AddToolButton(_ToolButton.StdDev, 0, 1424)
 
-                Dim tmp5 As String = c.NormalizeSelection(StringTable.Lookup(760478), "")
-                i(43) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(758888), 0, 2247, 3584, tmp5, 0, 0, 0)
+                i(43) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(758888), 0, 2247, 3584, c.NormalizeSelection(StringTable.Lookup(760478), ""), 0, 0, 0)
                 i(44) = c.AddRangeBox(_RangeType.SD, StringTable.Lookup(631544), StringTable.Lookup(20279), 349, 3556, "", 0, 0, 0)
 
-                Dim tmp2 As String = c.NormalizeSelection(StringTable.Lookup(760497), "")
-                i(45) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(759022), 0, 2251, 3571, tmp2, TOP)
+                i(45) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(759022), 0, 2251, 3571, c.NormalizeSelection(StringTable.Lookup(760497), ""), TOP)
                 c.Deactivate()
 
                 i(3) = c.AddComboBox(_ButtonType.ComboBox2, StringTable.Lookup(759069), StringTable.Lookup(222935), 470, 3572, "", 280, WIDTH + 167, 1)
@@ -606,8 +595,7 @@ Module ReportTables
                 ' this case but the shown calls do not pass it.
                 i(2) = c.AddComboBox(_ButtonType.ComboBox2, StringTable.Lookup(760806), StringTable.Lookup(9035), 350, 3581, row_height)
 
-                Dim tmp As String = c.NormalizeSelection(StringTable.Lookup(758308), "")
-                i(73) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(758363), 0, 2237, 3560, tmp, row_height)
+                i(73) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(758363), 0, 2237, 3560, c.NormalizeSelection(StringTable.Lookup(758308), ""), row_height)
 
                 c.Deactivate()
                 ' With WIDTH4 = 192 and WIDTH1 = 84, i(3) gets 275 and 192 + 152 = 344. i(74) and
@@ -632,12 +620,10 @@ Module ReportTables
                 i(91) = c.BuildSubHeading(StringTable.Lookup(758812))
                 i(10) = c.AddToolButton(_ToolButton.StdDev)
 
-                Dim tmp5 As String = c.NormalizeSelection(StringTable.Lookup(758857), "")
-                i(121) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(758888), 0, 2247, 3584, tmp5, 0, 0, 0)
+                i(121) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(758888), 0, 2247, 3584, c.NormalizeSelection(StringTable.Lookup(758857), ""), 0, 0, 0)
                 i(122) = c.AddRangeBox(_RangeType.SD, StringTable.Lookup(631544), StringTable.Lookup(20279), 349, 3556, "", 0, 0, 0)
 
-                Dim tmp2 As String = c.NormalizeSelection(StringTable.Lookup(758943), "")
-                i(123) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(759022), 0, 2251, 3571, tmp2, row_height)
+                i(123) = c.AddListButton(_ButtonType.ListBox, StringTable.Lookup(759022), 0, 2251, 3571, c.NormalizeSelection(StringTable.Lookup(758943), ""), row_height)
 
                 c.Deactivate()
                 ' This run repeats the values of i(3) and i(74) to i(77): 275 at 344, then 86 at
