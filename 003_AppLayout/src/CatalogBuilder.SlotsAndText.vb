@@ -16,7 +16,6 @@ Partial Module CatalogBuilder
     End Sub
 
     Friend Function SanitizeText(ByVal text As String) As String
-        Dim sanitized As String
         Dim result As String
         ' Order matters: each Replace runs on the previous step's result.
         result = Replace(text, StringTable.Lookup(1755), StringTable.Lookup(220665))
@@ -26,8 +25,7 @@ Partial Module CatalogBuilder
         result = Replace(result, StringTable.Lookup(62875), StringTable.Lookup(220665))
         result = Replace(result, StringTable.Lookup(62606), "")
         result = Replace(result, StringTable.Lookup(78786), StringTable.Lookup(34625))
-        sanitized = Replace(result, StringTable.Lookup(34857), StringTable.Lookup(230620))
-        Return sanitized
+        Return Replace(result, StringTable.Lookup(34857), StringTable.Lookup(230620))
     End Function
 
 End Module
