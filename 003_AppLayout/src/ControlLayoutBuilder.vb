@@ -1,11 +1,11 @@
 Module ControlLayoutBuilder
     ''' <summary>
-    ''' Fills the row strings for one procedure, chosen by BCnt. strLRF, Rows and strC are outputs.
+    ''' Fills the row strings for one procedure, chosen by procedureId. The title, lastIndex and strC are outputs.
     ''' oLRF is called strictly in source order, so moving a line also moves it relative to the
     ''' Deactivate/Activate and PushState/PopState calls around it. Each row is stored at a fixed
     ''' strC index chosen per procedure.
     ''' </summary>
-    Sub BuildPageLayout(ByRef BCnt As Integer, ByRef strLRF As String, ByRef Rows As Integer, ByRef strC() As String, ByRef oLRF As LabelLayout.PanelState)
+    Sub BuildPageLayout(ByRef procedureId As Integer, ByRef title As String, ByRef lastIndex As Integer, ByRef strC() As String, ByRef oLRF As LabelLayout.PanelState)
         Dim Y As Integer
         Dim tY As Integer
         Dim Ctl As Integer
@@ -34,17 +34,17 @@ Module ControlLayoutBuilder
         Dim Temp2 As String
         Dim Temp3 As String
         Dim ItemText As String
-        ' Only BCnt values 124, 125 and 235 to 238 are handled. Any other value changes nothing:
-        ' strLRF, Rows and strC keep whatever the caller passed, and oLRF receives no calls.
-        Select Case BCnt
+        ' Only procedureId values 124, 125 and 235 to 238 are handled. Any other value changes nothing:
+        ' title, lastIndex and strC keep whatever the caller passed, and oLRF receives no calls.
+        Select Case procedureId
             Case 124
-                strLRF = StringTable.Lookup(666535)
-                Rows = 79
+                title = StringTable.Lookup(666535)
+                lastIndex = 79
                 ' ReDim without Preserve discards the caller's array and creates indices 0 to
-                ' Rows, all Nothing. Rows must be at least the highest index written. 79 is
+                ' lastIndex, all Nothing. lastIndex must be at least the highest index written. 79 is
                 ' exactly the largest index used in this case (strC(79)), so any higher index
-                ' needs Rows raised too. Index 0 is never written.
-                ReDim strC(Rows)
+                ' needs lastIndex raised too. Index 0 is never written.
+                ReDim strC(lastIndex)
                 oLRF.Add(75, 270, 0, True)
                 Ctl = 110
                 lY = 45
@@ -221,11 +221,11 @@ Module ControlLayoutBuilder
                 ' index differs: 30 here and 13 in the others.
                 strC(30) = oLRF.AddButtonItem(PASS_15.Enums._ButtonType.TextBox2, StringTable.Lookup(564164), StringTable.Lookup(564175), 510, 0, 80)
             Case 125
-                strLRF = StringTable.Lookup(666535)
-                Rows = 55
-                ' Rows 55 equals the largest index written in this case (strC(55)). A higher index
-                ' without raising Rows would throw IndexOutOfRangeException.
-                ReDim strC(Rows)
+                title = StringTable.Lookup(666535)
+                lastIndex = 55
+                ' lastIndex 55 equals the largest index written in this case (strC(55)). A higher index
+                ' without raising lastIndex would throw IndexOutOfRangeException.
+                ReDim strC(lastIndex)
                 Ctl = 110
                 lY = 45
                 tY = Ctl
@@ -337,14 +337,14 @@ Module ControlLayoutBuilder
                 strC(13) = oLRF.AddButtonItem(PASS_15.Enums._ButtonType.TextBox2, StringTable.Lookup(564164), StringTable.Lookup(564175), 510, 0, 80)
 
             Case 235, 236, 237, 238
-                strLRF = StringTable.Lookup(596287)
-                Rows = 312
-                ' Rows is 312 and the highest index written is 311. Indices a given BCnt skips
+                title = StringTable.Lookup(596287)
+                lastIndex = 312
+                ' lastIndex is 312 and the highest index written is 311. Indices a given procedureId skips
                 ' stay Nothing. 235 and 237 leave strC(6), strC(7), strC(43), strC(143),
                 ' strC(159), strC(160) and strC(182) unset. 236 and 238 leave strC(4), strC(5),
                 ' strC(152), strC(153) and strC(183) unset.
-                ReDim strC(Rows)
-                Select Case BCnt
+                ReDim strC(lastIndex)
+                Select Case procedureId
                     Case 235
                         oLRF.Add(220, 270, -2, True)
                     Case 236
@@ -368,7 +368,7 @@ Module ControlLayoutBuilder
                 ' 235 and 237 fill strC(4) and strC(5), while 236 and 238 fill strC(6) and strC(7)
                 ' instead. strC(307) is written in every branch. 236 and 238 produce the same
                 ' strC(7) call.
-                Select Case BCnt
+                Select Case procedureId
                     Case 235
                         strC(307) = oLRF.BuildSubHeading(StringTable.Lookup(620232))
                         strC(4) = oLRF.AddRangeItem(PASS_15.Enums._RangeType.Prop01, StringTable.Lookup(708651), StringTable.Lookup(37068), 759, 163)
@@ -410,8 +410,8 @@ Module ControlLayoutBuilder
                 strC(112) = oLRF.BuildItemList(-17)
                 strC(170) = oLRF.AddLabel(StringTable.Lookup(709369), 40)
                 oLRF.Deactivate()
-                ' Exactly one of strC(183) and strC(182) is filled, depending on BCnt.
-                Select Case BCnt
+                ' Exactly one of strC(183) and strC(182) is filled, depending on procedureId.
+                Select Case procedureId
                     Case 235, 237
                         strC(183) = oLRF.AddLabel(StringTable.Lookup(709398), 325)
                     Case 236, 238
@@ -453,15 +453,15 @@ Module ControlLayoutBuilder
                 strC(40) = oLRF.AddButtonItem(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(595582), StringTable.Lookup(559413))
                 strC(22) = oLRF.AddButtonItem(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(595582), StringTable.Lookup(615465))
                 ' strC(143) here and strC(43) in the later list are filled only for 236 and 238.
-                Select Case BCnt
+                Select Case procedureId
                     Case 236, 238
                         strC(143) = oLRF.AddButtonItem(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(595632), StringTable.Lookup(619179))
                 End Select
                 strC(301) = oLRF.BuildHeading(StringTable.Lookup(564143))
                 strC(13) = oLRF.AddButtonItem(PASS_15.Enums._ButtonType.TextBox2, StringTable.Lookup(564164), StringTable.Lookup(564175), 510, 0, 80)
-                ' ItemId is set for all four BCnt values this outer case admits, so it never
+                ' ItemId is set for all four procedureId values this outer case admits, so it never
                 ' reaches AddStandardRow as 0.
-                Select Case BCnt
+                Select Case procedureId
                     Case 235
                         ItemId = 2351
                     Case 236
@@ -478,14 +478,14 @@ Module ControlLayoutBuilder
                 strC(21) = oLRF.AddButtonItem(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(595758), StringTable.Lookup(559391))
                 strC(41) = oLRF.AddButtonItem(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(595758), StringTable.Lookup(559413))
                 strC(42) = oLRF.AddButtonItem(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(595758), StringTable.Lookup(615465))
-                Select Case BCnt
+                Select Case procedureId
                     Case 236, 238
                         strC(43) = oLRF.AddButtonItem(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(595758), StringTable.Lookup(619179))
                 End Select
                 strC(19) = oLRF.BuildHeading(StringTable.Lookup(564588))
                 ' The four shared items between PushState and PopState are placed after
                 ' SetBounds(115, 140). SetRange(325, 120, 140) is called only after PopState,
-                ' ahead of the items that differ by BCnt.
+                ' ahead of the items that differ by procedureId.
                 oLRF.PushState()
                 oLRF.SetBounds(115, 140)
                 strC(154) = oLRF.AddButtonItem(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(709689), StringTable.Lookup(255454))
@@ -494,9 +494,9 @@ Module ControlLayoutBuilder
                 strC(158) = oLRF.AddButtonItem(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(564890), StringTable.Lookup(559391))
                 oLRF.PopState()
                 oLRF.SetRange(325, 120, 140)
-                ' strC(150) is filled for every BCnt. 235 and 237 add strC(152) and strC(153). 236
+                ' strC(150) is filled for every procedureId. 235 and 237 add strC(152) and strC(153). 236
                 ' and 238 add strC(159) and strC(160).
-                Select Case BCnt
+                Select Case procedureId
                     Case 235
                         strC(150) = oLRF.AddButtonItem(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(709740), StringTable.Lookup(564702))
                         strC(152) = oLRF.AddButtonItem(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(709785), StringTable.Lookup(709816))
