@@ -7,7 +7,7 @@ Friend Module LayoutBuilder10
     ''' all go back to the caller through the ByRef parameters. Each array slot holds one built
     ''' panel item, and the slot number is the key the rest of the program reads it by.
     ''' </summary>
-    Public Sub BuildPageLayout(ByRef iModuleIndex As Integer, ByRef strModuleName As String, ByRef iModuleItemsCount As Integer, ByRef array_new As String(), ByRef constRA As LabelLayout.PanelState)
+    Public Sub BuildPageLayout(ByRef procedureId As Integer, ByRef title As String, ByRef lastIndex As Integer, ByRef array_new As String(), ByRef constRA As LabelLayout.PanelState)
         Dim strJoined As String
         Dim str1 As String
         Dim str2 As String
@@ -17,17 +17,17 @@ Friend Module LayoutBuilder10
 
         ' Only procedures 291 and 296 are handled. For any other index nothing is assigned, so all
         ' ByRef arguments return exactly as they came in.
-        Select Case iModuleIndex
+        Select Case procedureId
             Case 291
-                strModuleName = ResourceStrings.Lookup(596287)
-                iModuleItemsCount = 342
+                title = ResourceStrings.Lookup(596287)
+                lastIndex = 342
 
                 ' A VB ReDim with an upper bound of 342 gives slots 0 to 342. The highest slot
-                ' written below is 342, so that bound and iModuleItemsCount must grow together.
+                ' written below is 342, so that bound and lastIndex must grow together.
                 ' ReDim without Preserve also discards whatever array the caller passed in. Slots
                 ' that are never assigned, including 0 and most of the low numbers, stay Nothing,
                 ' so readers of the array must allow for empty slots.
-                ReDim array_new(iModuleItemsCount)
+                ReDim array_new(lastIndex)
 
                 constRA.Add(267, 270, True)
                 str1 = ResourceStrings.Lookup(644046)
@@ -148,10 +148,10 @@ Friend Module LayoutBuilder10
 
             Case 296
                 ' Both procedures share this title and the 342-slot array size.
-                strModuleName = ResourceStrings.Lookup(596287)
-                iModuleItemsCount = 342
+                title = ResourceStrings.Lookup(596287)
+                lastIndex = 342
 
-                ReDim array_new(iModuleItemsCount)
+                ReDim array_new(lastIndex)
 
                 ' This Add call takes an extra -2 argument that the call in procedure 291 does not
                 ' have. The two procedures therefore start their layout from different settings

@@ -5,23 +5,24 @@
 ''' </summary>
 Friend Module LayoutBuilder2
     ''' <summary>
-    ''' d picks the design. On return g holds the highest slot index and i is a fresh array of g + 1
-    ''' slots, 0 through g. Slot 0 is never written, and any slot a design skips stays Nothing. A d
-    ''' with no matching Case leaves e, g and i as the caller passed them and adds nothing to j.
+    ''' designId picks the design. On return lastIndex holds the highest slot index and i is a
+    ''' fresh array of lastIndex + 1 slots, 0 through lastIndex. Slot 0 is never written, and any
+    ''' slot a design skips stays Nothing. A designId with no matching Case leaves title, lastIndex
+    ''' and i as the caller passed them and adds nothing to j.
     ''' </summary>
-    Public Sub BuildLayout(ByRef d As Integer, ByRef e As String, ByRef g As Integer, ByRef i As String(), ByRef j As LabelLayout.PanelState)
+    Public Sub BuildLayout(ByRef designId As Integer, ByRef title As String, ByRef lastIndex As Integer, ByRef i As String(), ByRef j As LabelLayout.PanelState)
         ' There is no Case Else, so an unknown design id falls through without any error.
-        Select Case d
+        Select Case designId
 
             Case 248
-                e = StringTable.Lookup(596287)
-                ' g must be at least the largest slot written in this case, which is 312 from
-                ' i(312) below. ReDim i(312) gives 313 slots, 0 to 312. A smaller g would make
+                title = StringTable.Lookup(596287)
+                ' lastIndex must be at least the largest slot written in this case, which is 312 from
+                ' i(312) below. ReDim i(312) gives 313 slots, 0 to 312. A smaller lastIndex would make
                 ' that assignment throw IndexOutOfRangeException.
-                g = 312
+                lastIndex = 312
                 ' ReDim without Preserve discards the caller's array contents, so nothing from an
                 ' earlier design carries over into this one.
-                ReDim i(g)
+                ReDim i(lastIndex)
                 j.Add(203, 270, True)
                 i(1) = j.BuildRow(5, 182, j.NormalizeSelection(StringTable.Lookup(615604), ""))
                 ' Slot numbers do not follow call order: 302 is filled before 7. The index only
@@ -96,11 +97,11 @@ Friend Module LayoutBuilder2
                 i(153) = j.AddChoice(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(616326), StringTable.Lookup(616351))
 
             Case 198
-                e = StringTable.Lookup(616360)
+                title = StringTable.Lookup(616360)
                 ' 329 is the largest slot written in this case, by the i(329) checkbox, so ReDim
                 ' gives 330 slots, 0 to 329.
-                g = 329
-                ReDim i(g)
+                lastIndex = 329
+                ReDim i(lastIndex)
                 j.Add(150, 270, True)
                 i(1) = j.BuildRow(1, 890, 2003, j.NormalizeSelection(StringTable.Lookup(616494), ""), 150)
                 i(303) = j.AddCodeLine(StringTable.Lookup(559110))
@@ -221,12 +222,12 @@ Friend Module LayoutBuilder2
             ' third id added to this Case would get no i(1) row and would leave m at 0, unless
             ' every inner Select gains a branch for it.
             Case 233, 234
-                e = StringTable.Lookup(596287)
-                ' g is 310, but the highest slot either design writes is 309, so slot 310 always
+                title = StringTable.Lookup(596287)
+                ' lastIndex is 310, but the highest slot either design writes is 309, so slot 310 always
                 ' stays Nothing.
-                g = 310
-                ReDim i(g)
-                Select Case d
+                lastIndex = 310
+                ReDim i(lastIndex)
+                Select Case designId
                     Case 233
                         ' The two designs differ here in the first and third arguments, 240, -5
                         ' against 225, -4. BuildRow also differs in its second and last values,
@@ -245,7 +246,7 @@ Friend Module LayoutBuilder2
                 ' 233 gets a list in slot 143. 234 instead gets labels in 170 and 171, with 171
                 ' added between Deactivate and Activate at j.Indent + j.Margin - 2. The slots one
                 ' design skips stay Nothing.
-                Select Case d
+                Select Case designId
                     Case 233
                         i(143) = j.AddChoice(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(617587), StringTable.Lookup(559172), 230)
                     Case 234
@@ -271,7 +272,7 @@ Friend Module LayoutBuilder2
                 i(164) = j.AddToolButton(PASS_15.Enums._ToolButton.OddsRatio)
                 ' Only slots 270, 271 and 240 are filled by both designs. 233 also fills 31, 161,
                 ' 7, 272, 118, 241, 145, 179 and 273. 234 also fills 162, 180 and 123.
-                Select Case d
+                Select Case designId
                     Case 233
                         i(31) = j.AddLinkedChoice(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(585584), 0, 2333, 3194, StringTable.Lookup(617975), 115)
                         i(271) = j.BuildSubHeading(StringTable.Lookup(618086))
@@ -303,7 +304,7 @@ Friend Module LayoutBuilder2
                 i(6) = j.AddRangeInput(PASS_15.Enums._RangeType.Corr_GTNeg1_LT1, StringTable.Lookup(618989), StringTable.Lookup(619052), 510, 1991)
                 ' The first argument, 180 for 233 and 90 for 234, is repeated in the SetBounds
                 ' call further down for the same design.
-                Select Case d
+                Select Case designId
                     Case 233
                         j.Add(180, 60)
                     Case 234
@@ -326,7 +327,7 @@ Friend Module LayoutBuilder2
                 i(100) = j.AddChoice(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(563923), StringTable.Lookup(559413))
                 ' 234 adds a second list in slot 46, which stays Nothing for 233. Slot 22 takes a
                 ' different looked-up text in each design.
-                Select Case d
+                Select Case designId
                     Case 233
                         i(22) = j.AddChoice(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(619101), StringTable.Lookup(619122))
                     Case 234
@@ -339,7 +340,7 @@ Friend Module LayoutBuilder2
                 ' m starts at 0, and each design sets it before AddStandardRow: 2368 for 233 and
                 ' 1120 for 234.
                 Dim m As Integer
-                Select Case d
+                Select Case designId
                     Case 233
                         m = 2368
                     Case 234
@@ -348,7 +349,7 @@ Friend Module LayoutBuilder2
                 LabelLayout.AddStandardRow(m, i, j, 150)
                 j.Add(170, 150)
                 i(18) = j.AddCodeLine(StringTable.Lookup(564322))
-                Select Case d
+                Select Case designId
                     Case 233
                         j.SetBounds(180, 60)
                     Case 234
@@ -357,7 +358,7 @@ Friend Module LayoutBuilder2
                 i(21) = j.AddChoice(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(564405), StringTable.Lookup(559391))
                 i(105) = j.AddChoice(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(564426), StringTable.Lookup(559413))
                 ' This mirrors the block above: 234 adds slot 107, which stays Nothing for 233.
-                Select Case d
+                Select Case designId
                     Case 233
                         i(106) = j.AddChoice(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(564405), StringTable.Lookup(619122))
                     Case 234
@@ -379,7 +380,7 @@ Friend Module LayoutBuilder2
                 j.SetRange(325, 60, 140)
                 ' 233 fills 150, 151, 156 and 158. 234 fills only 150 and 151, leaving 156 and 158
                 ' Nothing.
-                Select Case d
+                Select Case designId
                     Case 233
                         i(150) = j.AddChoice(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(619351), StringTable.Lookup(619380))
                         i(151) = j.AddChoice(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(619391), StringTable.Lookup(586958))
@@ -397,13 +398,13 @@ Friend Module LayoutBuilder2
             ' 240, 241 and 180 are never filled, o is 2367 or 1118, and the SetRange middle
             ' argument is 45.
             Case 231, 232
-                e = StringTable.Lookup(596287)
+                title = StringTable.Lookup(596287)
                 ' 309 matches the highest slot written, i(309), so ReDim gives exactly 310 slots.
-                g = 309
-                ReDim i(g)
+                lastIndex = 309
+                ReDim i(lastIndex)
                 ' As in 233/234, each inner Select lists exactly 231 and 232. Any other id would
                 ' get no i(1) row and would leave o at 0.
-                Select Case d
+                Select Case designId
                     Case 231
                         j.Add(225, 270, -4, True)
                         i(1) = j.BuildRow(1, 2364, j.NormalizeSelection(StringTable.Lookup(619550), ""), 190)
@@ -415,7 +416,7 @@ Friend Module LayoutBuilder2
                 i(89) = j.AddLabel(StringTable.Lookup(587056), 550, 17, 0, 1)
                 i(294) = j.AddCodeLine(StringTable.Lookup(229646))
                 i(7) = j.AddChoice(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(619688), StringTable.Lookup(619707), 100)
-                Select Case d
+                Select Case designId
                     Case 231
                         i(143) = j.AddChoice(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(617587), StringTable.Lookup(559172), 230)
                     Case 232
@@ -438,7 +439,7 @@ Friend Module LayoutBuilder2
                 i(296) = j.AddCodeLine(StringTable.Lookup(559948))
                 i(164) = j.AddToolButton(PASS_15.Enums._ToolButton.OddsRatio)
                 ' 231 fills 31, 271, 161, 118, 270, 145 and 3. 232 fills only 270, 162 and 123.
-                Select Case d
+                Select Case designId
                     Case 231
                         i(31) = j.AddLinkedChoice(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(585584), 0, 2333, 173, StringTable.Lookup(619754), 115)
                         i(271) = j.BuildSubHeading(StringTable.Lookup(587303))
@@ -456,7 +457,7 @@ Friend Module LayoutBuilder2
                 i(2) = j.AddRangeInput(PASS_15.Enums._RangeType.Prop01, StringTable.Lookup(586062), StringTable.Lookup(37082), 336, 3187)
                 i(309) = j.BuildSubHeading(StringTable.Lookup(618940))
                 i(6) = j.AddRangeInput(PASS_15.Enums._RangeType.Corr_GTNeg1_LT1, StringTable.Lookup(618989), StringTable.Lookup(619052), 510, 1991)
-                Select Case d
+                Select Case designId
                     Case 231
                         j.Add(180, 60)
                     Case 232
@@ -474,7 +475,7 @@ Friend Module LayoutBuilder2
                 i(301) = j.AddCodeLine(StringTable.Lookup(563854))
                 i(20) = j.AddChoice(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(619080), StringTable.Lookup(559391))
                 i(100) = j.AddChoice(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(563923), StringTable.Lookup(559413))
-                Select Case d
+                Select Case designId
                     Case 231
                         i(22) = j.AddChoice(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(619101), StringTable.Lookup(619122))
                     Case 232
@@ -487,7 +488,7 @@ Friend Module LayoutBuilder2
                 ' o starts at 0, and each design sets it before AddStandardRow: 2367 for 231 and
                 ' 1118 for 232.
                 Dim o As Integer
-                Select Case d
+                Select Case designId
                     Case 231
                         o = 2367
                     Case 232
@@ -496,7 +497,7 @@ Friend Module LayoutBuilder2
                 LabelLayout.AddStandardRow(o, i, j, 150)
                 j.Add(170, 150)
                 i(18) = j.AddCodeLine(StringTable.Lookup(564322))
-                Select Case d
+                Select Case designId
                     Case 231
                         j.SetBounds(180, 60)
                     Case 232
@@ -504,7 +505,7 @@ Friend Module LayoutBuilder2
                 End Select
                 i(21) = j.AddChoice(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(564405), StringTable.Lookup(559391))
                 i(105) = j.AddChoice(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(564426), StringTable.Lookup(559413))
-                Select Case d
+                Select Case designId
                     Case 231
                         i(106) = j.AddChoice(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(564405), StringTable.Lookup(619122))
                     Case 232
@@ -521,7 +522,7 @@ Friend Module LayoutBuilder2
                 i(154) = j.AddChoice(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(619301), StringTable.Lookup(619322))
                 j.PopState()
                 j.SetRange(325, 45, 140)
-                Select Case d
+                Select Case designId
                     Case 231
                         i(150) = j.AddChoice(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(588522), StringTable.Lookup(588547))
                         i(151) = j.AddChoice(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(588554), StringTable.Lookup(586958))
@@ -538,10 +539,10 @@ Friend Module LayoutBuilder2
             ' whose arguments differ per design: 2363, 170 for 146 and 2366, 172 for 147. Slots
             ' 240 and 241 are filled again, as in 233/234.
             Case 146, 147
-                e = StringTable.Lookup(596287)
-                g = 309
-                ReDim i(g)
-                Select Case d
+                title = StringTable.Lookup(596287)
+                lastIndex = 309
+                ReDim i(lastIndex)
+                Select Case designId
                     Case 146
                         j.Add(225, 270, -4, True)
                         i(1) = j.BuildRow(1, 2364, j.NormalizeSelection(StringTable.Lookup(619856), ""), 190)
@@ -552,7 +553,7 @@ Friend Module LayoutBuilder2
                 i(88) = j.AddLabel(StringTable.Lookup(585487), 550, -3, 0, 1)
                 i(89) = j.AddLabel(StringTable.Lookup(587056), 550, 17, 0, 1)
                 i(294) = j.AddCodeLine(StringTable.Lookup(229646))
-                Select Case d
+                Select Case designId
                     Case 146
                         i(7) = j.AddLinkedChoice(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(596462), 0, 2363, 170, StringTable.Lookup(620091), 230)
                         i(143) = j.AddChoice(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(617587), StringTable.Lookup(559172), 230)
@@ -576,7 +577,7 @@ Friend Module LayoutBuilder2
                 i(128) = j.BuildPowerLabel(PASS_15.Enums._RangeType.Int_2to500_M1, StringTable.Lookup(617883), StringTable.Lookup(617906), StringTable.Lookup(230664), 0)
                 i(296) = j.AddCodeLine(StringTable.Lookup(559948))
                 i(164) = j.AddToolButton(PASS_15.Enums._ToolButton.OddsRatio)
-                Select Case d
+                Select Case designId
                     Case 146
                         i(31) = j.AddLinkedChoice(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(585584), 0, 2333, 171, StringTable.Lookup(620157), 115)
                         i(271) = j.BuildSubHeading(StringTable.Lookup(620232))
@@ -604,7 +605,7 @@ Friend Module LayoutBuilder2
                 i(2) = j.AddRangeInput(PASS_15.Enums._RangeType.Prop01, StringTable.Lookup(586062), StringTable.Lookup(37082), 336, 3187)
                 i(309) = j.BuildSubHeading(StringTable.Lookup(618940))
                 i(6) = j.AddRangeInput(PASS_15.Enums._RangeType.Corr_GTNeg1_LT1, StringTable.Lookup(618989), StringTable.Lookup(619052), 510, 1991)
-                Select Case d
+                Select Case designId
                     Case 146
                         j.Add(180, 60)
                     Case 147
@@ -622,7 +623,7 @@ Friend Module LayoutBuilder2
                 i(301) = j.AddCodeLine(StringTable.Lookup(563854))
                 i(20) = j.AddChoice(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(619080), StringTable.Lookup(559391))
                 i(100) = j.AddChoice(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(563923), StringTable.Lookup(559413))
-                Select Case d
+                Select Case designId
                     Case 146
                         i(22) = j.AddChoice(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(619101), StringTable.Lookup(619122))
                     Case 147
@@ -635,7 +636,7 @@ Friend Module LayoutBuilder2
                 ' r starts at 0, and each design sets it before AddStandardRow: 2367 for 146 and
                 ' 1118 for 147.
                 Dim r As Integer
-                Select Case d
+                Select Case designId
                     Case 146
                         r = 2367
                     Case 147
@@ -644,7 +645,7 @@ Friend Module LayoutBuilder2
                 LabelLayout.AddStandardRow(r, i, j, 150)
                 j.Add(170, 150)
                 i(18) = j.AddCodeLine(StringTable.Lookup(564322))
-                Select Case d
+                Select Case designId
                     Case 146
                         j.SetBounds(180, 60)
                     Case 147
@@ -652,7 +653,7 @@ Friend Module LayoutBuilder2
                 End Select
                 i(21) = j.AddChoice(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(564405), StringTable.Lookup(559391))
                 i(105) = j.AddChoice(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(564426), StringTable.Lookup(559413))
-                Select Case d
+                Select Case designId
                     Case 146
                         i(106) = j.AddChoice(PASS_15.Enums._ButtonType.ListBox, StringTable.Lookup(564405), StringTable.Lookup(619122))
                     Case 147
@@ -671,7 +672,7 @@ Friend Module LayoutBuilder2
                 j.SetRange(325, 45, 140)
                 ' 146 fills 150, 151, 156 and 158. 147 fills only 150 and 151, leaving 156 and 158
                 ' Nothing.
-                Select Case d
+                Select Case designId
                     Case 146
                         i(150) = j.AddChoice(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(588522), StringTable.Lookup(588547))
                         i(151) = j.AddChoice(PASS_15.Enums._ButtonType.ComboBox2, StringTable.Lookup(588554), StringTable.Lookup(586958))

@@ -1,13 +1,13 @@
 Imports PASS_15.Enums
 Module LayoutBuilder7
     ''' <summary>
-    ''' Fills FormText, MaxControl and ControlName for the procedure named by _FormID, and the
+    ''' Fills FormText, MaxControl and ControlName for the procedure named by formId, and the
     ''' caller receives the new array through ByRef. There is no Case Else, so a form ID with no
-    ''' matching Case leaves all three outputs exactly as the caller passed them. _FormID itself is
+    ''' matching Case leaves all three outputs exactly as the caller passed them. formId itself is
     ''' never changed.
     ''' </summary>
-    Public Sub BuildControlLayout(ByRef _FormID As Integer, ByRef FormText As String, ByRef MaxControl As Integer, ByRef ControlName() As String, ByRef formlayout As LabelLayout.PanelState)
-        Select Case _FormID
+    Public Sub BuildControlLayout(ByRef formId As Integer, ByRef FormText As String, ByRef MaxControl As Integer, ByRef ControlName() As String, ByRef formlayout As LabelLayout.PanelState)
+        Select Case formId
 
             Case 117
                 FormText = ResourceStrings.Lookup(596287)

@@ -1,33 +1,33 @@
 Module LayoutBuilder8
     ''' <summary>
-    ''' Builds the layout for the procedure variant in used. It returns the input file in infile,
-    ''' the slot count in form_size and the entries in combo, and it adds the controls through
+    ''' Builds the layout for the procedure variant in procedureId. It returns the title in title,
+    ''' the highest slot index in lastIndex and the entries in combo, and it adds the controls through
     ''' action. combo is indexed by fixed slot numbers. Most slots hold the same kind of entry in
     ''' every variant, but slot 7, slots 179 to 182 and slots 343 to 345 change role between
     ''' branches, so check every branch before reusing a slot.
     ''' </summary>
-    Public Sub BuildLayout(ByRef used As Integer, ByRef infile As String, ByRef form_size As Integer, ByRef combo As String(), ByRef action As LabelLayout.PanelState)
+    Public Sub BuildLayout(ByRef procedureId As Integer, ByRef title As String, ByRef lastIndex As Integer, ByRef combo As String(), ByRef action As LabelLayout.PanelState)
         ' little template for Single Comparison of 2 Proportions
 
         Dim TextBox, t1, t2, t3, t4, t5 As String
 
-        ' There is no Case Else. For any other value of used, no branch runs: infile, form_size
+        ' There is no Case Else. For any other procedureId, no branch runs: title, lastIndex
         ' and combo come back exactly as the caller passed them, and nothing is added to action.
-        Select Case used
+        Select Case procedureId
             Case 359
-                ' Every branch sets infile to the same looked-up text. Only form_size and the
+                ' Every branch sets title to the same looked-up text. Only lastIndex and the
                 ' controls differ between variants.
-                infile = ResourceStrings.Lookup(633188)
+                title = ResourceStrings.Lookup(633188)
                 ' 1/1/05
-                form_size = 342
+                lastIndex = 342
 
                 ' ReDim combo(342) gives 343 entries, indexes 0 to 342. The highest slot written
                 ' in this branch is 342, the last list in the data-at-end block, so it fits with
-                ' nothing to spare. A new slot above 342 needs form_size raised first, or the
+                ' nothing to spare. A new slot above 342 needs lastIndex raised first, or the
                 ' assignment throws IndexOutOfRangeException. Without Preserve, ReDim drops
                 ' whatever array the caller passed and every slot starts as Nothing. Because combo
                 ' is ByRef, the caller receives the new array.
-                ReDim combo(form_size)
+                ReDim combo(lastIndex)
 
                 action.Add(195, 270, -1, True)
 
@@ -283,21 +283,21 @@ Module LayoutBuilder8
                 combo(152) = action.AddControl(PASS_15.Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(587033), ResourceStrings.Lookup(94132)) 'AVERAGE_1
 
             ' Variants 223, 224 and 225 share one layout and differ only inside the nested Selects
-            ' on used. Any step placed outside those Selects runs for all three.
+            ' on procedureId. Any step placed outside those Selects runs for all three.
             Case 223, 224, 225
-                infile = ResourceStrings.Lookup(633188)
-                form_size = 350
+                title = ResourceStrings.Lookup(633188)
+                lastIndex = 350
                 ' ReDim combo(350) gives 351 entries, indexes 0 to 350. The highest slot written
                 ' in this branch is 344, so slots 345 to 350 stay Nothing unless a called routine
                 ' fills them. The old contents of the caller's array are discarded.
-                ReDim combo(form_size)
+                ReDim combo(lastIndex)
 
                 action.Add(220, 270, True)
 
                 ' None of these nested Selects has a Case Else. A code added to the outer Case
                 ' list but not here would leave combo(1) as Nothing. The same applies to each
-                ' later Select on used in this branch, and every one of them needs the new code.
-                Select Case used
+                ' later Select on procedureId in this branch, and every one of them needs the new code.
+                Select Case procedureId
                     Case 223
                         t2 = ResourceStrings.Lookup(664893)
                         t5 = ResourceStrings.Lookup(664912)
@@ -335,7 +335,7 @@ Module LayoutBuilder8
                 '
                 ' INPUT_FM.F1
                 '
-                Select Case used
+                Select Case procedureId
                     Case 223
                         combo(7) = action.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(665008), ResourceStrings.Lookup(619707), 100)
                         combo(143) = action.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(665029), ResourceStrings.Lookup(559172), 230)
@@ -391,7 +391,7 @@ Module LayoutBuilder8
                 ' Each branch fills a different set of slots: 31, 306, 161, 118, 145 and 3 only
                 ' for 223, 162 and 123 only for 224, and 163, 128 and 172 only for 225. Slots that
                 ' a variant skips stay Nothing for it.
-                Select Case used
+                Select Case procedureId
                     Case 223
                         combo(31) = action.AddBoundControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(585584), 0, 2333, 3183, ResourceStrings.Lookup(665130), 110)
                         combo(306) = action.BuildSubHeading(ResourceStrings.Lookup(587303))
@@ -461,7 +461,7 @@ Module LayoutBuilder8
                 Dim ba0 As New LabelLayout.ControlIds
                 ba0.Slot54 = 56
                 ba0.Slot55 = 57
-                Select Case used
+                Select Case procedureId
                     Case 223
                         ' A Dim inside a Case block is scoped to that block in VB.NET. So the
                         ' three branches can each declare ba1 without a name clash, and no value
@@ -523,7 +523,7 @@ Module LayoutBuilder8
 
                 ' Only variant 223 fills slots 158 and 159 here. For 224 and 225 those slots stay
                 ' Nothing.
-                Select Case used
+                Select Case procedureId
                     Case 223
                         combo(150) = action.AddControl(PASS_15.Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(588522), ResourceStrings.Lookup(588547)) 'RES_PROP01_1
                         combo(151) = action.AddControl(PASS_15.Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(588554), ResourceStrings.Lookup(586958))
@@ -545,17 +545,17 @@ Module LayoutBuilder8
             ' bound slot 7 control and the per-variant range boxes. A slot change in one group
             ' usually needs the same change in the others.
             Case 220, 221, 222
-                infile = ResourceStrings.Lookup(633188)
-                form_size = 350
+                title = ResourceStrings.Lookup(633188)
+                lastIndex = 350
                 ' The sizing is the same as for variants 223 to 225: 351 entries, with 344 as the
                 ' highest slot written here. Slots this code does not assign stay Nothing.
-                ReDim combo(form_size)
+                ReDim combo(lastIndex)
 
 
                 ' The first call on action has a different first argument per variant, so it sits
                 ' inside this Select. All three codes have a branch, so the call always runs
                 ' exactly once before the labels below.
-                Select Case used
+                Select Case procedureId
                     Case 220
                         action.Add(215, 270, True)
                         t2 = ResourceStrings.Lookup(665185)
@@ -596,7 +596,7 @@ Module LayoutBuilder8
                 '
                 ' INPUT_FM.F1
                 '
-                Select Case used
+                Select Case procedureId
                     Case 220
                         combo(7) = action.AddBoundControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(596462), 1, 857, 3191, ResourceStrings.Lookup(620091), 230)
                         combo(143) = action.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(665029), ResourceStrings.Lookup(559172), 230)
@@ -648,7 +648,7 @@ Module LayoutBuilder8
                 '
                 combo(164) = action.AddToolButton(PASS_15.Enums._ToolButton.OddsRatio) ' Set to odds ratio
 
-                Select Case used
+                Select Case procedureId
                     Case 220
                         combo(31) = action.AddBoundControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(585584), 0, 2333, 3188, ResourceStrings.Lookup(665329), 110)
                         combo(306) = action.BuildSubHeading(ResourceStrings.Lookup(587303))
@@ -732,7 +732,7 @@ Module LayoutBuilder8
                 Dim bz0 As New LabelLayout.ControlIds
                 bz0.Slot54 = 56
                 bz0.Slot55 = 57
-                Select Case used
+                Select Case procedureId
                     Case 220
                         ' bz1 is local to this Case block. Each branch declares its own copy with
                         ' its own id: 2341, 1990 or 1991.
@@ -791,7 +791,7 @@ Module LayoutBuilder8
 
                 action.SetRange(310, 60, 140)
 
-                Select Case used
+                Select Case procedureId
                     Case 220
                         combo(150) = action.AddControl(PASS_15.Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(588522), ResourceStrings.Lookup(588547)) 'RES_PROP01_1
                         combo(151) = action.AddControl(PASS_15.Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(588554), ResourceStrings.Lookup(586958))
@@ -810,18 +810,18 @@ Module LayoutBuilder8
             ' slots 343 to 345. These are shifted so that the extra range boxes in each variant
             ' have room.
             Case 226, 227, 228
-                infile = ResourceStrings.Lookup(633188)
+                title = ResourceStrings.Lookup(633188)
                 ' ReDim combo(345) gives 346 entries, indexes 0 to 345. The last list in the
                 ' data-at-end block takes slot 345, so the top index is used exactly, and any
-                ' higher slot needs form_size raised first.
-                form_size = 345
-                ReDim combo(form_size)
+                ' higher slot needs lastIndex raised first.
+                lastIndex = 345
+                ReDim combo(lastIndex)
 
 
                 ' Variant 226 calls the four-argument Add with -2, while 227 and 228 use the
                 ' three-argument form. Each branch must make exactly one of these calls before the
                 ' shared labels.
-                Select Case used
+                Select Case procedureId
                     Case 226
                         action.Add(240, 270, -2, True)
                         t2 = ResourceStrings.Lookup(665840)
@@ -862,7 +862,7 @@ Module LayoutBuilder8
                 '
                 ' INPUT_FM.F1
                 '
-                Select Case used
+                Select Case procedureId
                     ' Slot 7 is left out for all three variants here because variant 226 fills it
                     ' with a range box further down. Adding the slot 7 list back in this Select
                     ' would be overwritten for 226, or would overwrite that range box, depending
@@ -915,7 +915,7 @@ Module LayoutBuilder8
                 '
                 combo(164) = action.AddToolButton(PASS_15.Enums._ToolButton.OddsRatio) ' Set to odds ratio
 
-                Select Case used
+                Select Case procedureId
                     Case 226
                         combo(31) = action.AddBoundControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(585584), 0, 2333, 3194, ResourceStrings.Lookup(665904), 110)
                         combo(306) = action.BuildSubHeading(ResourceStrings.Lookup(618086))
@@ -969,7 +969,7 @@ Module LayoutBuilder8
                 ' In this group, slot 343 already holds a sub-heading inside every variant branch
                 ' above. So the shared sub-heading for the last proportion moves to slot 344, and
                 ' the list that uses slot 344 in the other groups moves to 345. That shift is why
-                ' form_size is 345 here.
+                ' lastIndex is 345 here.
                 combo(344) = action.BuildSubHeading(ResourceStrings.Lookup(588386))
                 combo(2) = action.AddRangeBox(PASS_15.Enums._RangeType.Prop01, ResourceStrings.Lookup(586062), ResourceStrings.Lookup(37082), 336, 3187)
 
@@ -1016,7 +1016,7 @@ Module LayoutBuilder8
                 Dim cb0 As New LabelLayout.ControlIds
                 cb0.Slot54 = 56
                 cb0.Slot55 = 57
-                Select Case used
+                Select Case procedureId
                     Case 226
                         ' cb1 is local to this Case block. The three branches pass 2342, 1995 and
                         ' 1996.
@@ -1075,7 +1075,7 @@ Module LayoutBuilder8
 
                 action.SetRange(325, 60, 140)
 
-                Select Case used
+                Select Case procedureId
                     Case 226
                         combo(150) = action.AddControl(PASS_15.Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(619351), ResourceStrings.Lookup(619380)) 'RES_PROP01_1
                         combo(151) = action.AddControl(PASS_15.Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(619391), ResourceStrings.Lookup(586958))

@@ -169,18 +169,18 @@ Module LayoutFactory
         BuildTermList = sAdd
     End Function
 
-    Public Sub PopulateLayout(ByRef off As Integer, ByRef Unit As String, ByRef entryCount As Integer, ByRef saQ() As String, ByRef xyz As LabelLayout.PanelState)
-        ' Only study types 300 to 304 are handled. Any other value returns with Unit, entryCount
+    Public Sub PopulateLayout(ByRef layoutId As Integer, ByRef title As String, ByRef entryCount As Integer, ByRef saQ() As String, ByRef xyz As LabelLayout.PanelState)
+        ' Only study types 300 to 304 are handled. Any other value returns with title, entryCount
         ' and saQ unchanged.
-        Select Case off
+        Select Case layoutId
             Case 300, 301, 302, 303, 304
 
                 ' Variant 300 gets its own unit text. Variants 301 to 304 share one.
-                Select Case off
+                Select Case layoutId
                     Case 300
-                        Unit = ResourceStrings.Lookup(746050)
+                        title = ResourceStrings.Lookup(746050)
                     Case Else
-                        Unit = ResourceStrings.Lookup(746177)
+                        title = ResourceStrings.Lookup(746177)
                 End Select
 
                 ' This must be at least the highest slot written below, which is 237 at the combo
@@ -193,7 +193,7 @@ Module LayoutFactory
                 Dim xH As Integer = 60
                 ' Variant 300 shows only the heading. The extended variants also fill slots 1, 48
                 ' and 9, which stay Nothing for 300.
-                Select Case off
+                Select Case layoutId
                     Case 300
                         saQ(38) = xyz.BuildHeading(ResourceStrings.Lookup(746280))
                     Case Else
@@ -248,7 +248,7 @@ Module LayoutFactory
 
                 ' The list in slot 30 exists only in the extended variants. In the basic variant
                 ' slot 30 stays Nothing.
-                If off <> 300 Then
+                If layoutId <> 300 Then
                     saQ(30) = xyz.AddListBox(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(652750), 0, 1932, 3397, islr, 170, 0, iPosNameTerms)
                 End If
 
@@ -468,7 +468,7 @@ Module LayoutFactory
                 ' Slots 47, 203 and 46 get the same check boxes in both branches. Slots 173 and 46
                 ' are specific to 300, while 11, 178, 28 and 112 are specific to the extended
                 ' variants.
-                Select Case off
+                Select Case layoutId
                     Case 300
                         saQ(173) = xyz.AddCheckBox(ResourceStrings.Lookup(616880), 1, 1032)
                         saQ(47) = xyz.AddCheckBox(ResourceStrings.Lookup(563638), 1, 1450)
@@ -514,7 +514,7 @@ Module LayoutFactory
 
                 ' The basic variant builds its own plot and label rows. The extended variants get
                 ' the standard row through AddStandardRow, using the slot map below.
-                Select Case off
+                Select Case layoutId
                     Case 300
                         xyz.Add(170, 195)
                         saQ(58) = xyz.BuildHeading(ResourceStrings.Lookup(617222))

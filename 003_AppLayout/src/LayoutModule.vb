@@ -4,27 +4,27 @@ Module LayoutModule
 
     ''' <summary>
     ''' Fills the panel state, entry-slot array, toolbar text and array size for the procedure
-    ''' chosen by Ct. All arguments are ByRef, so the caller's variables are replaced, not copies.
+    ''' chosen by procedureId. All arguments are ByRef, so the caller's variables are replaced, not copies.
     ''' Cases 18 to 21 each rebuild LstTxt from scratch.
     ''' </summary>
-    Public Sub PopulateLayout(ByRef Ct As Integer, ByRef ToolTxt As String, ByRef SPos As Integer, ByRef LstTxt() As String, ByRef cMale As LabelLayout.PanelState)
+    Public Sub PopulateLayout(ByRef procedureId As Integer, ByRef title As String, ByRef lastIndex As Integer, ByRef LstTxt() As String, ByRef cMale As LabelLayout.PanelState)
 
-        ' There is no Case Else. Any Ct outside 18 to 21 returns with ToolTxt, SPos, LstTxt and
+        ' There is no Case Else. Any procedureId outside 18 to 21 returns with title, lastIndex, LstTxt and
         ' cMale exactly as the caller passed them.
-        Select Case Ct
+        Select Case procedureId
 
 
             Case 18
 
                 ' All four cases set the same toolbar string, so the procedures differ only in
                 ' their entry layout.
-                ToolTxt = StringTable.Lookup(596287)
-                ' SPos must be at least the highest slot written below, here 313 (slots 312 and
+                title = StringTable.Lookup(596287)
+                ' lastIndex must be at least the highest slot written below, here 313 (slots 312 and
                 ' 313). A larger slot index throws IndexOutOfRangeException after the ReDim.
-                SPos = 313
+                lastIndex = 313
                 ' ReDim without Preserve discards earlier contents. ReDim LstTxt(313) gives 314
                 ' elements, 0 to 313, all Nothing until assigned.
-                ReDim LstTxt(SPos)
+                ReDim LstTxt(lastIndex)
 
                 cMale.Add(273, 270, True)
                 LstTxt(1) = cMale.BuildRow(2, 1542, cMale.NormalizeSelection(StringTable.Lookup(727317), ""), 250)
@@ -108,11 +108,11 @@ Module LayoutModule
 
             Case 19
 
-                ToolTxt = StringTable.Lookup(596287)
-                ' The highest slot written in this case is 307, the deactivated field, so SPos
+                title = StringTable.Lookup(596287)
+                ' The highest slot written in this case is 307, the deactivated field, so lastIndex
                 ' cannot drop below 307.
-                SPos = 307
-                ReDim LstTxt(SPos)
+                lastIndex = 307
+                ReDim LstTxt(lastIndex)
 
                 cMale.Add(247, 270, True)
                 LstTxt(1) = cMale.BuildRow(2, 1544, cMale.NormalizeSelection(StringTable.Lookup(725639), ""), 270)
@@ -169,11 +169,11 @@ Module LayoutModule
 
             Case 20
 
-                ToolTxt = StringTable.Lookup(596287)
+                title = StringTable.Lookup(596287)
                 ' The highest slot this code writes here is 306. Slot 307 is still allocated but
                 ' not assigned below.
-                SPos = 307
-                ReDim LstTxt(SPos)
+                lastIndex = 307
+                ReDim LstTxt(lastIndex)
 
                 cMale.Add(185, 270, True)
                 LstTxt(1) = cMale.BuildRow(2, 1537, cMale.NormalizeSelection(StringTable.Lookup(726083), ""), 150)
@@ -226,10 +226,10 @@ Module LayoutModule
 
             Case 21
 
-                ToolTxt = StringTable.Lookup(596287)
-                ' Slots 312 and 313 are written below, so SPos stays 313 as in case 18.
-                SPos = 313
-                ReDim LstTxt(SPos)
+                title = StringTable.Lookup(596287)
+                ' Slots 312 and 313 are written below, so lastIndex stays 313 as in case 18.
+                lastIndex = 313
+                ReDim LstTxt(lastIndex)
 
                 cMale.Add(277, 270, True)
                 LstTxt(1) = cMale.BuildRow(2, 1550, cMale.NormalizeSelection(StringTable.Lookup(727317), ""), 270)

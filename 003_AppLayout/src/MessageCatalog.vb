@@ -1,30 +1,30 @@
 Module MessageCatalog
-    Public Sub SetCodeMessages(ByRef d As Integer, ByRef e() As String)
-        Select Case d
+    Public Sub SetCodeMessages(ByRef code As Integer, ByRef lines() As String)
+        Select Case code
             Case 164
-                ' ReDim without Preserve discards whatever array the caller passed. e always
+                ' ReDim without Preserve discards whatever array the caller passed. lines always
                 ' ends up with indices 0 to 6, and slots 0, 2, 3 and 5 stay Nothing.
-                ReDim e(6)
-                e(1) = StringTable.Lookup(781947)
-                e(4) = StringTable.Lookup(551926)
-                e(6) = StringTable.Lookup(551953)
+                ReDim lines(6)
+                lines(1) = StringTable.Lookup(781947)
+                lines(4) = StringTable.Lookup(551926)
+                lines(6) = StringTable.Lookup(551953)
             Case 165
-                ReDim e(6)
-                e(1) = StringTable.Lookup(781988)
-                e(4) = StringTable.Lookup(551926)
-                e(6) = StringTable.Lookup(551953)
+                ReDim lines(6)
+                lines(1) = StringTable.Lookup(781988)
+                lines(4) = StringTable.Lookup(551926)
+                lines(6) = StringTable.Lookup(551953)
             ' Codes 211 to 213 reuse the line-1 text of 189, and 214 to 216 reuse that of 190.
             ' A change here affects all four codes in the case.
             Case 189, 211, 212, 213
-                ReDim e(6)
-                e(1) = StringTable.Lookup(782031)
-                e(4) = StringTable.Lookup(551926)
-                e(6) = StringTable.Lookup(551953)
+                ReDim lines(6)
+                lines(1) = StringTable.Lookup(782031)
+                lines(4) = StringTable.Lookup(551926)
+                lines(6) = StringTable.Lookup(551953)
             Case 190, 214, 215, 216
-                ReDim e(6)
-                e(1) = StringTable.Lookup(782092)
-                e(4) = StringTable.Lookup(551926)
-                e(6) = StringTable.Lookup(551953)
+                ReDim lines(6)
+                lines(1) = StringTable.Lookup(782092)
+                lines(4) = StringTable.Lookup(551926)
+                lines(6) = StringTable.Lookup(551953)
         End Select
     End Sub
 

@@ -1,12 +1,12 @@
 Module ReportBuilder6
     ''' <summary>
-    ''' Fills sTitle, iNum_CBX and c_Control for the design number in iCBX_Design, and adds the same
+    ''' Fills title, lastIndex and c_Control for the design number in designId, and adds the same
     ''' controls to m_eCBX in call order. Only 46, 51 to 53 and 55 to 57 have a Case. For any other
     ''' number nothing matches, so the three ByRef outputs keep whatever the caller passed in and
-    ''' nothing is added to m_eCBX. iCBX_Design is only read here, never assigned. A slot that a
+    ''' nothing is added to m_eCBX. designId is only read here, never assigned. A slot that a
     ''' design does not assign stays Nothing after the ReDim.
     ''' </summary>
-    Sub BuildReport(ByRef iCBX_Design As Integer, ByRef sTitle As String, ByRef iNum_CBX As Integer, ByRef c_Control() As String, ByRef m_eCBX As LabelLayout.PanelState)
+    Sub BuildReport(ByRef designId As Integer, ByRef title As String, ByRef lastIndex As Integer, ByRef c_Control() As String, ByRef m_eCBX As LabelLayout.PanelState)
         Dim sText As String
         Dim sPart1 As String
         Dim sPart2 As String
@@ -20,20 +20,20 @@ Module ReportBuilder6
         ' Besides adding controls, these calls change the state later calls are made in: Add,
         ' PushState, PopState, Deactivate, Activate, SetBounds, SetRange and the CurrentIndex
         ' assignment. Before moving a line, check which of these it sits between, in every branch.
-        Select Case iCBX_Design
+        Select Case designId
             Case 46
-                sTitle = ResourceStrings.Lookup(558659)
-                ' iNum_CBX is the upper bound of c_Control, not a count. ReDim c_Control(659)
+                title = ResourceStrings.Lookup(558659)
+                ' lastIndex is the upper bound of c_Control, not a count. ReDim c_Control(659)
                 ' gives indices 0 to 659, which is 660 entries. 659 is also the highest slot
                 ' written below, at c_Control(659). A new slot above 659 needs this number raised
                 ' first, or the assignment throws IndexOutOfRangeException.
-                iNum_CBX = 659
+                lastIndex = 659
                 ' ReDim without Preserve throws away everything the caller had in c_Control and
                 ' leaves every slot Nothing. It therefore has to run before any slot is written.
                 ' That includes the calls further down that are handed the whole array:
                 ' ButtonLabelTable.PopulateButtons, ButtonLabelTable.PopulateButtonLabels and
                 ' LabelLayout.AddRowWithOptions.
-                ReDim c_Control(iNum_CBX)
+                ReDim c_Control(lastIndex)
                 ' This is the first Add of the panel. Only its first number differs by design: 195
                 ' here, 220, 180 and 220 for 51 to 53, and 215, 180 and 225 for 55 to 57. The 270
                 ' and True are the same in all of them.
@@ -296,17 +296,17 @@ Module ReportBuilder6
                 c_Control(645) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(587033), ResourceStrings.Lookup(94132))
 
             ' Designs 51, 52 and 53 share this branch. The nested Select Case blocks on
-            ' iCBX_Design pick the values that differ per design. The outer Case admits only these
+            ' designId pick the values that differ per design. The outer Case admits only these
             ' three numbers, and each inner Select lists all three, so exactly one arm of every
             ' inner block always runs. In particular, iHelpId is always set before
             ' AddRowWithOptions. A fourth number added to the outer Case also needs an arm in
             ' every inner Select. Without one, iHelpId stays at the Integer default of 0 and the
             ' slots written only in those arms stay Nothing.
             Case 51, 52, 53
-                sTitle = ResourceStrings.Lookup(558659)
-                iNum_CBX = 659
-                ReDim c_Control(iNum_CBX)
-                Select Case iCBX_Design
+                title = ResourceStrings.Lookup(558659)
+                lastIndex = 659
+                ReDim c_Control(lastIndex)
+                Select Case designId
                     Case 51
                         m_eCBX.Add(220, 270, True)
                     Case 52
@@ -326,7 +326,7 @@ Module ReportBuilder6
                 ' Only the first text of slots 10 and 7 varies by design. The second texts (559172
                 ' and 587121) and the widths (220 and 120) are shared. Design 46 uses widths 210
                 ' and 165 with other texts.
-                Select Case iCBX_Design
+                Select Case designId
                     Case 51
                         c_Control(10) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(587083), ResourceStrings.Lookup(559172), 220)
                         c_Control(7) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.List_42, ResourceStrings.Lookup(587102), ResourceStrings.Lookup(587121), 120)
@@ -371,7 +371,7 @@ Module ReportBuilder6
                 ' never written and stays Nothing. Slot 531 is a subheading in 52 and 53 but a
                 ' Prop01 range input in 51. Slot 542 is a plain label in 51 and 52 but a label
                 ' title in 53, where 543 also gets a label.
-                Select Case iCBX_Design
+                Select Case designId
                     Case 51
                         c_Control(31) = m_eCBX.AddChoiceControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(585584), 0, 2333, 3183, ResourceStrings.Lookup(587252), 110)
                         c_Control(540) = m_eCBX.BuildSubHeading(ResourceStrings.Lookup(587303))
@@ -462,7 +462,7 @@ Module ReportBuilder6
                 c_Control(608) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(563923), ResourceStrings.Lookup(559413))
                 ' Slot 22 gets a different second text per design. The same three texts reappear
                 ' for slot 611 in the later Select.
-                Select Case iCBX_Design
+                Select Case designId
                     Case 51
                         c_Control(22) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(586836), ResourceStrings.Lookup(588425))
                     Case 52
@@ -481,7 +481,7 @@ Module ReportBuilder6
                 uIds.Slot55 = 67
                 ' iHelpId must be set in every arm before AddRowWithOptions reads it. The outer
                 ' Case guarantees that only 51, 52 or 53 reach this point.
-                Select Case iCBX_Design
+                Select Case designId
                     Case 51
                         iHelpId = 1363
                     Case 52
@@ -511,7 +511,7 @@ Module ReportBuilder6
                 c_Control(18) = m_eCBX.BuildHeading(ResourceStrings.Lookup(564322))
                 c_Control(21) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(564405), ResourceStrings.Lookup(559391))
                 c_Control(610) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(564426), ResourceStrings.Lookup(559413))
-                Select Case iCBX_Design
+                Select Case designId
                     Case 51
                         c_Control(611) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(564405), ResourceStrings.Lookup(588425))
                     Case 52
@@ -536,7 +536,7 @@ Module ReportBuilder6
                 m_eCBX.SetRange(305, 45, 140)
                 ' Only the 51 arm writes 643 and 644. After this block, 52 and 53 leave those two
                 ' slots Nothing.
-                Select Case iCBX_Design
+                Select Case designId
                     Case 51
                         c_Control(641) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(588522), ResourceStrings.Lookup(588547))
                         c_Control(642) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(588554), ResourceStrings.Lookup(586958))
@@ -557,10 +557,10 @@ Module ReportBuilder6
             ' uses BuildItemList(10) where 53 uses 5. The last group uses SetRange(315, 70, 140)
             ' instead of (305, 45, 140).
             Case 55, 56, 57
-                sTitle = ResourceStrings.Lookup(558659)
-                iNum_CBX = 659
-                ReDim c_Control(iNum_CBX)
-                Select Case iCBX_Design
+                title = ResourceStrings.Lookup(558659)
+                lastIndex = 659
+                ReDim c_Control(lastIndex)
+                Select Case designId
                     Case 55
                         m_eCBX.Add(215, 270, True)
                     Case 56
@@ -576,7 +576,7 @@ Module ReportBuilder6
                 sText = m_eCBX.NormalizeSelection(sText, "")
                 c_Control(1) = m_eCBX.BuildRow(1, 1149, sText, 260)
                 c_Control(303) = m_eCBX.BuildHeading(ResourceStrings.Lookup(559110))
-                Select Case iCBX_Design
+                Select Case designId
                     Case 55
                         c_Control(10) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(587083), ResourceStrings.Lookup(559172), 220)
                         c_Control(7) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.List_42, ResourceStrings.Lookup(589035), ResourceStrings.Lookup(587121), 120)
@@ -617,7 +617,7 @@ Module ReportBuilder6
                 c_Control(628) = m_eCBX.AddRangeInput(PASS_15.Enums._RangeType.Percent, ResourceStrings.Lookup(559760), ResourceStrings.Lookup(1997), 1877, 3287)
                 c_Control(294) = m_eCBX.BuildHeading(ResourceStrings.Lookup(559948))
                 c_Control(527) = m_eCBX.AddToolButton(PASS_15.Enums._ToolButton.OddsRatio)
-                Select Case iCBX_Design
+                Select Case designId
                     Case 55
                         c_Control(31) = m_eCBX.AddChoiceControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(585584), 0, 2333, 3188, ResourceStrings.Lookup(587252), 110)
                         c_Control(540) = m_eCBX.BuildSubHeading(ResourceStrings.Lookup(587303))
@@ -706,7 +706,7 @@ Module ReportBuilder6
                 c_Control(300) = m_eCBX.BuildHeading(ResourceStrings.Lookup(563854))
                 c_Control(20) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(563923), ResourceStrings.Lookup(559391))
                 c_Control(608) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(563923), ResourceStrings.Lookup(559413))
-                Select Case iCBX_Design
+                Select Case designId
                     Case 55
                         c_Control(22) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(586836), ResourceStrings.Lookup(588425))
                     Case 56
@@ -725,7 +725,7 @@ Module ReportBuilder6
                 uIds.Slot55 = 67
                 ' These are the same three help ids that 51, 52 and 53 use (1363, 1364 and 1365),
                 ' so 55 shares an id with 51, 56 with 52 and 57 with 53.
-                Select Case iCBX_Design
+                Select Case designId
                     Case 55
                         iHelpId = 1363
                     Case 56
@@ -755,7 +755,7 @@ Module ReportBuilder6
                 c_Control(18) = m_eCBX.BuildHeading(ResourceStrings.Lookup(564322))
                 c_Control(21) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(564405), ResourceStrings.Lookup(559391))
                 c_Control(610) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(564426), ResourceStrings.Lookup(559413))
-                Select Case iCBX_Design
+                Select Case designId
                     Case 55
                         c_Control(611) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ListBox, ResourceStrings.Lookup(564405), ResourceStrings.Lookup(588425))
                     Case 56
@@ -780,7 +780,7 @@ Module ReportBuilder6
                 ' Designs 55 to 57 use 315 and 70 here. Every other design uses 305 and 45 with
                 ' the same 140.
                 m_eCBX.SetRange(315, 70, 140)
-                Select Case iCBX_Design
+                Select Case designId
                     Case 55
                         c_Control(641) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(588522), ResourceStrings.Lookup(588547))
                         c_Control(642) = m_eCBX.AddControl(PASS_15.Enums._ButtonType.ComboBox2, ResourceStrings.Lookup(588554), ResourceStrings.Lookup(586958))

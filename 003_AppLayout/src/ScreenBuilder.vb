@@ -11,7 +11,7 @@ Module ScreenBuilder
     ''' its highest label index and its labels are written to the caller's variables. _Structure is
     ''' extended in place and is never replaced.
     ''' </summary>
-    Public Sub BuildScreen(ByRef _Parent_Model_Selection As Integer, ByRef _Model_Module As String, ByRef _ModelSize As Integer, ByRef _Lbls() As String, ByRef _Structure As LabelLayout.PanelState)
+    Public Sub BuildScreen(ByRef procedureId As Integer, ByRef moduleName As String, ByRef lastIndex As Integer, ByRef _Lbls() As String, ByRef _Structure As LabelLayout.PanelState)
         Dim _Help1 As String
         Dim _Help2 As String
         Dim _Help3 As String
@@ -22,16 +22,16 @@ Module ScreenBuilder
         Dim _HelpText As String
         Dim _ComboScope As LabelLayout.EntryScope
         ' Only 249, 251 and 253 are handled. There is no Case Else, so any other value returns
-        ' with _Model_Module, _ModelSize, _Lbls and _Structure exactly as the caller passed them.
-        Select Case _Parent_Model_Selection
+        ' with moduleName, lastIndex, _Lbls and _Structure exactly as the caller passed them.
+        Select Case procedureId
             Case 249
-                _Model_Module = ResourceStrings.Lookup(596287)
-                _ModelSize = 345
+                moduleName = ResourceStrings.Lookup(596287)
+                lastIndex = 345
                 ' ReDim without Preserve drops any labels from an earlier call, and every slot
-                ' this case does not assign stays Nothing. _ModelSize must be at least the highest
+                ' this case does not assign stays Nothing. lastIndex must be at least the highest
                 ' index written below. Here that is 345, from _Lbls(345), so the array has 346
                 ' slots (0 to 345).
-                ReDim _Lbls(0 To _ModelSize)
+                ReDim _Lbls(0 To lastIndex)
                 _Structure.Add(200, 270, True)
                 _Help1 = ResourceStrings.Lookup(630155)
                 _Help2 = ResourceStrings.Lookup(686376)
@@ -166,11 +166,11 @@ Module ScreenBuilder
                 _Lbls(151) = _Structure.Create_Button(_ButtonType.ComboBox2, ResourceStrings.Lookup(616303), ResourceStrings.Lookup(615810))
                 _Lbls(152) = _Structure.Create_Button(_ButtonType.ComboBox2, ResourceStrings.Lookup(616326), ResourceStrings.Lookup(616351))
             Case 251
-                _Model_Module = ResourceStrings.Lookup(596287)
-                _ModelSize = 342
+                moduleName = ResourceStrings.Lookup(596287)
+                lastIndex = 342
                 ' The highest index written in this case is 342, from _Lbls(342), so a bound of
                 ' 342 is exactly enough. Any control with a higher slot needs this raised.
-                ReDim _Lbls(0 To _ModelSize)
+                ReDim _Lbls(0 To lastIndex)
                 _Structure.Add(201, 270, True)
                 _Help1 = ResourceStrings.Lookup(658285)
                 _Help2 = ResourceStrings.Lookup(658316)
@@ -289,11 +289,11 @@ Module ScreenBuilder
                 _Lbls(152) = _Structure.Create_Button(_ButtonType.ComboBox2, ResourceStrings.Lookup(616303), ResourceStrings.Lookup(663781))
                 _Lbls(153) = _Structure.Create_Button(_ButtonType.ComboBox2, ResourceStrings.Lookup(616326), ResourceStrings.Lookup(616351))
             Case 253
-                _Model_Module = ResourceStrings.Lookup(686710)
-                _ModelSize = 312
+                moduleName = ResourceStrings.Lookup(686710)
+                lastIndex = 312
                 ' The highest index written here is 312, from the second block's title _Lbls(312).
                 ' The formula loops below stop at 275.
-                ReDim _Lbls(0 To _ModelSize)
+                ReDim _Lbls(0 To lastIndex)
                 _Structure.Add(178, 270, True)
                 _Lbls(1) = _Structure.BuildRow(4, 980, _Structure.NormalizeSelection(ResourceStrings.Lookup(686811), ""), 160, 56)
                 _Lbls(117) = _Structure.AddLabel(ResourceStrings.Lookup(585487), 550, -1, 0, 1)

@@ -4,34 +4,34 @@
 ''' </summary>
 Module ScreenLayoutFactory
     ''' <summary>
-    ''' Fills U_Title, U_Group_Num and U_Name_Array for the screen chosen by I_Pass_Num, and adds
+    ''' Fills title, lastIndex and U_Name_Array for the screen chosen by screenId, and adds
     ''' that screen's controls to U_S in on-screen order. Each U_Name_Array index holds what the U_S
     ''' call returned for one control, so an index must keep meaning the same control. Moving a call
     ''' changes where its control is placed, because every call follows the one before it.
     ''' </summary>
-    Public Sub BuildScreen(ByRef I_Pass_Num As Integer, ByRef U_Title As String, ByRef U_Group_Num As Integer, ByRef U_Name_Array() As String, ByRef U_S As LabelLayout.PanelState)
+    Public Sub BuildScreen(ByRef screenId As Integer, ByRef title As String, ByRef lastIndex As Integer, ByRef U_Name_Array() As String, ByRef U_S As LabelLayout.PanelState)
 
         Dim T_Text, T_Part1, T_Part2, T_Part3, T_Part4, T_Part5 As String
         Dim T_Top_out1 As Integer
         Dim T_Ids1, T_Ids2 As LabelLayout.ControlIds
 
-        ' Only 397 and 410 are handled. For any other value nothing runs, and U_Title,
-        ' U_Group_Num, U_Name_Array and U_S keep whatever the caller passed in.
-        Select Case I_Pass_Num
+        ' Only 397 and 410 are handled. For any other value nothing runs, and title,
+        ' lastIndex, U_Name_Array and U_S keep whatever the caller passed in.
+        Select Case screenId
             ' The full screen. Case 410 builds the same screen without some sections, so a shared
             ' control changed here usually needs the same change there.
             Case 397
 
-                U_Title = StringTable.Lookup(589588)
-                ' U_Group_Num must be set before the ReDim below, which takes the array size from
+                title = StringTable.Lookup(589588)
+                ' lastIndex must be set before the ReDim below, which takes the array size from
                 ' it.
-                U_Group_Num = 650
+                lastIndex = 650
 
                 ' The upper bound is 650, so the valid indices are 0 to 650 (651 slots); the
-                ' highest index written here is 630. Writing to any index above U_Group_Num throws
+                ' highest index written here is 630. Writing to any index above lastIndex throws
                 ' IndexOutOfRangeException. Because there is no Preserve, the caller's array is
                 ' replaced by a new one, and any index not assigned below stays Nothing.
-                ReDim U_Name_Array(U_Group_Num)
+                ReDim U_Name_Array(lastIndex)
 
                 U_S.Add(244, 270, True)
 
@@ -566,12 +566,12 @@ Module ScreenLayoutFactory
             ' heading 521 and combo 335, check boxes 307 and 178, and the block from heading 298
             ' to control 55. Those indices stay Nothing in the array returned from this case.
             Case 410
-                U_Title = StringTable.Lookup(596170)
+                title = StringTable.Lookup(596170)
                 ' The array keeps the same upper bound, 650, as case 397, even though fewer
                 ' indices are filled.
-                U_Group_Num = 650
+                lastIndex = 650
 
-                ReDim U_Name_Array(U_Group_Num)
+                ReDim U_Name_Array(lastIndex)
 
                 U_S.Add(244, 270, True)
 
