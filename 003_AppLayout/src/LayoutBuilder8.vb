@@ -458,27 +458,27 @@ Module LayoutBuilder8
                 items(302) = panel.BuildHeading(ResourceStrings.Lookup(564143))   ' text BOX A22 in INPUT_FM.F1 --- B4 Proportions
                 items(13) = panel.AddControl(PASS_15.Enums._ButtonType.TextBox2, ResourceStrings.Lookup(564164), ResourceStrings.Lookup(564175), 510, 0, 80) 'B4TEXT1
 
-                Dim ba0 As New LabelLayout.ControlIds
-                ba0.Slot54 = 56
-                ba0.Slot55 = 57
+                Dim rowIds As New LabelLayout.ControlIds
+                rowIds.Slot54 = 56
+                rowIds.Slot55 = 57
                 Select Case procedureId
                     Case 223
                         ' A Dim inside a Case block is scoped to that block in VB.NET. So the
-                        ' three branches can each declare ba1 without a name clash, and no value
+                        ' three branches can each declare rowId without a name clash, and no value
                         ' from one branch is visible in another.
-                        Dim ba1 As Integer = 2341
-                        LabelLayout.AddRowWithOptions(ba1,
-                            ba0, items, panel,
+                        Dim rowId As Integer = 2341
+                        LabelLayout.AddRowWithOptions(rowId,
+                            rowIds, items, panel,
                             150, LabelLayout.ControlIds.LabelStyle.Setup)
                     Case 224
-                        Dim ba1 As Integer = 1990
-                        LabelLayout.AddRowWithOptions(ba1,
-                            ba0, items, panel,
+                        Dim rowId As Integer = 1990
+                        LabelLayout.AddRowWithOptions(rowId,
+                            rowIds, items, panel,
                             150, LabelLayout.ControlIds.LabelStyle.Setup)
                     Case 225
-                        Dim ba1 As Integer = 1991
-                        LabelLayout.AddRowWithOptions(ba1,
-                            ba0, items, panel,
+                        Dim rowId As Integer = 1991
+                        LabelLayout.AddRowWithOptions(rowId,
+                            rowIds, items, panel,
                             150, LabelLayout.ControlIds.LabelStyle.Setup)
                 End Select
                 panel.Add(170, 150)
@@ -729,26 +729,26 @@ Module LayoutBuilder8
                 items(302) = panel.BuildHeading(ResourceStrings.Lookup(564143))   ' text BOX A22 in INPUT_FM.F1 --- B4 Proportions
                 items(13) = panel.AddControl(PASS_15.Enums._ButtonType.TextBox2, ResourceStrings.Lookup(564164), ResourceStrings.Lookup(564175), 510, 0, 80) 'B4TEXT1
 
-                Dim bz0 As New LabelLayout.ControlIds
-                bz0.Slot54 = 56
-                bz0.Slot55 = 57
+                Dim rowIds As New LabelLayout.ControlIds
+                rowIds.Slot54 = 56
+                rowIds.Slot55 = 57
                 Select Case procedureId
                     Case 220
-                        ' bz1 is local to this Case block. Each branch declares its own copy with
+                        ' rowId is local to this Case block. Each branch declares its own copy with
                         ' its own id: 2341, 1990 or 1991.
-                        Dim bz1 As Integer = 2341
-                        LabelLayout.AddRowWithOptions(bz1,
-                            bz0, items, panel,
+                        Dim rowId As Integer = 2341
+                        LabelLayout.AddRowWithOptions(rowId,
+                            rowIds, items, panel,
                             150, LabelLayout.ControlIds.LabelStyle.Setup)
                     Case 221
-                        Dim bz1 As Integer = 1990
-                        LabelLayout.AddRowWithOptions(bz1,
-                            bz0, items, panel,
+                        Dim rowId As Integer = 1990
+                        LabelLayout.AddRowWithOptions(rowId,
+                            rowIds, items, panel,
                             150, LabelLayout.ControlIds.LabelStyle.Setup)
                     Case 222
-                        Dim bz1 As Integer = 1991
-                        LabelLayout.AddRowWithOptions(bz1,
-                            bz0, items, panel,
+                        Dim rowId As Integer = 1991
+                        LabelLayout.AddRowWithOptions(rowId,
+                            rowIds, items, panel,
                             150, LabelLayout.ControlIds.LabelStyle.Setup)
                 End Select
                 panel.Add(170, 150)
@@ -1013,26 +1013,26 @@ Module LayoutBuilder8
                 items(302) = panel.BuildHeading(ResourceStrings.Lookup(564143))   ' text BOX A22 in INPUT_FM.F1 --- B4 Proportions
                 items(13) = panel.AddControl(PASS_15.Enums._ButtonType.TextBox2, ResourceStrings.Lookup(564164), ResourceStrings.Lookup(564175), 510, 0, 80) 'B4TEXT1
 
-                Dim cb0 As New LabelLayout.ControlIds
-                cb0.Slot54 = 56
-                cb0.Slot55 = 57
+                Dim rowIds As New LabelLayout.ControlIds
+                rowIds.Slot54 = 56
+                rowIds.Slot55 = 57
                 Select Case procedureId
                     Case 226
-                        ' cb1 is local to this Case block. The three branches pass 2342, 1995 and
+                        ' rowId is local to this Case block. The three branches pass 2342, 1995 and
                         ' 1996.
-                        Dim cb1 As Integer = 2342
-                        LabelLayout.AddRowWithOptions(cb1,
-                            cb0, items, panel,
+                        Dim rowId As Integer = 2342
+                        LabelLayout.AddRowWithOptions(rowId,
+                            rowIds, items, panel,
                             150, LabelLayout.ControlIds.LabelStyle.Setup)
                     Case 227
-                        Dim cb1 As Integer = 1995
-                        LabelLayout.AddRowWithOptions(cb1,
-                            cb0, items, panel,
+                        Dim rowId As Integer = 1995
+                        LabelLayout.AddRowWithOptions(rowId,
+                            rowIds, items, panel,
                             150, LabelLayout.ControlIds.LabelStyle.Setup)
                     Case 228
-                        Dim cb1 As Integer = 1996
-                        LabelLayout.AddRowWithOptions(cb1,
-                            cb0, items, panel,
+                        Dim rowId As Integer = 1996
+                        LabelLayout.AddRowWithOptions(rowId,
+                            rowIds, items, panel,
                             150, LabelLayout.ControlIds.LabelStyle.Setup)
                 End Select
                 panel.Add(170, 150)

@@ -9,7 +9,7 @@ Module ScreenBuilder2
     Public Sub BuildScreen(ByRef screenId As Integer, ByRef caption As String, ByRef lastIndex As Integer, ByRef items() As String, ByRef panel As LabelLayout.PanelState)
         ' Only 69 and 68 are tested at this level; every other id drops to Case Else and the
         ' nested Select there. Each Case body is its own block scope. That is why ids, joined and
-        ' p1_ can be declared again in later cases, and why none of them carries over from one
+        ' plotRowBase can be declared again in later cases, and why none of them carries over from one
         ' screen to another.
         Select Case screenId
 
@@ -613,16 +613,16 @@ Module ScreenBuilder2
                         items(25) = panel.AddCheckBox(StringTable.Lookup(321303), 0, 1045, 166)
                         panel.Activate()
                         panel.PopState()
-                        ' p1_ is the base offset for the second plot row. The check box gets 300 +
+                        ' plotRowBase is the base offset for the second plot row. The check box gets 300 +
                         ' 20 = 320, the histogram button 300 + 43 = 343, and the deactivated box
-                        ' 300 + 149 = 449. Changing p1_ moves all three together. The first row
+                        ' 300 + 149 = 449. Changing plotRowBase moves all three together. The first row
                         ' uses a fixed 166 instead.
-                        Dim p1_ As Integer = 300
+                        Dim plotRowBase As Integer = 300
 
-                        items(178) = panel.AddCheckBox(StringTable.Lookup(605953), 1, 1033, p1_ + 20)
-                        items(363) = panel.HistogramButton(p1_ + 43)
+                        items(178) = panel.AddCheckBox(StringTable.Lookup(605953), 1, 1033, plotRowBase + 20)
+                        items(363) = panel.HistogramButton(plotRowBase + 43)
                         panel.Deactivate()
-                        items(364) = panel.AddCheckBox(StringTable.Lookup(321303), 0, 1045, p1_ + 149)
+                        items(364) = panel.AddCheckBox(StringTable.Lookup(321303), 0, 1045, plotRowBase + 149)
                         panel.Activate()
                         items(290) = panel.BuildHeading(StringTable.Lookup(321322))
 
@@ -765,12 +765,12 @@ Module ScreenBuilder2
                         panel.PopState()
                         ' Same base as on screen 63: 320 for the check box, 343 for the histogram
                         ' button and 449 for the deactivated box.
-                        Dim p1_ As Integer = 300
+                        Dim plotRowBase As Integer = 300
 
-                        items(178) = panel.AddCheckBox(StringTable.Lookup(605953), 1, 1033, p1_ + 20)
-                        items(363) = panel.HistogramButton(p1_ + 43)
+                        items(178) = panel.AddCheckBox(StringTable.Lookup(605953), 1, 1033, plotRowBase + 20)
+                        items(363) = panel.HistogramButton(plotRowBase + 43)
                         panel.Deactivate()
-                        items(364) = panel.AddCheckBox(StringTable.Lookup(321303), 0, 1045, p1_ + 149)
+                        items(364) = panel.AddCheckBox(StringTable.Lookup(321303), 0, 1045, plotRowBase + 149)
                         panel.Activate()
                         items(290) = panel.BuildHeading(StringTable.Lookup(321322))
 
