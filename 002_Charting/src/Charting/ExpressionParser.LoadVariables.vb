@@ -239,7 +239,7 @@ Namespace Charting
 						' This runs once per target variable. The lookup below is rebuilt from
 						' TaggedObjects each time, so a later target in the same row sees the
 						' values just computed for earlier ones.
-						Do While AlignmentPadding <= AlignmentBytes
+						Do While AlignmentPadding <= TargetCount
 							StreamFlags = 0
 							For ReserveCount = 1 To StreamLength
 								' HeaderSize 0 means one column at HeaderOffset. Otherwise the
@@ -315,7 +315,7 @@ Namespace Charting
 							AlignmentPadding = AlignmentPadding + 1
 						Loop
 						' The row is stored only after every target has been computed.
-						ExportHelpers.WriteRowValues((TableIndex), AlignmentBytes, SecondaryValues, TaggedObjects)
+						ExportHelpers.WriteRowValues((TableIndex), TargetCount, SecondaryValues, TaggedObjects)
 						' Progress is reported every 1000 rows.
 						If TableIndex Mod 1000 = 0 Then
 							ExportHelpers.ShowStatus(StringTable2.GetText(521988) & SecondaryValues(1).VarNo & StringTable2.GetText(280973) & TableIndex, False, True)

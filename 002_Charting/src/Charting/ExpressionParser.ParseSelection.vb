@@ -122,7 +122,7 @@ Namespace Charting
                         End If
                     Next _searchIndex
 
-                    ReDim ObjectItems(AlignmentBytes)
+                    ReDim ObjectItems(TargetCount)
                     ReDim DeferredList(SocketTimeout)
                     PageHeight = SecondaryValues(1).VarNo
                     For TableIndex = ThrottleCount To ThrottleWindow

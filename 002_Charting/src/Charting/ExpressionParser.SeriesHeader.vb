@@ -46,7 +46,7 @@ Partial Friend NotInheritable Class ExpressionParser
         'SET VARLIST IN LIST ORDER
         ReDim TertiaryValues(SocketTimeout)
         SliceCount = 0
-        FormulaHelpers.MergeVarNumbers(SliceCount, AlignmentBytes, SecondaryValues, TertiaryValues)
+        FormulaHelpers.MergeVarNumbers(SliceCount, TargetCount, SecondaryValues, TertiaryValues)
         FormulaHelpers.MergeVarNumbers(SliceCount, SliceIndex, ValueBuffer, TertiaryValues)
 
         ReDim OrderIndices(SocketTimeout)

@@ -2,12 +2,12 @@ Namespace Charting
 Partial Friend NotInheritable Class ExpressionParser
 
     ''' <summary>
-    ''' Sets the variables the formula writes (SecondaryValues(1..AlignmentBytes)): the formula's
+    ''' Sets the variables the formula writes (SecondaryValues(1..TargetCount)): the formula's
     ''' own column, ScanOffset. Every form that writes rows reads its target from there.
     ''' </summary>
     Private Sub ClearExtracts()
-        AlignmentBytes = 1
-        ReDim SecondaryValues(AlignmentBytes)
+        TargetCount = 1
+        ReDim SecondaryValues(TargetCount)
         SecondaryValues(1).VarNo = ScanOffset
     End Sub
 

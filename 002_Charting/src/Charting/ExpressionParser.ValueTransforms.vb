@@ -8,8 +8,8 @@ Partial Friend NotInheritable Class ExpressionParser
 #Region " *** _ROWWISE ***"
 #Region " *** PrivateMembers_ROWWISE ***"
     ' The other fields used here are declared in ExpressionParser.vb.
-    Private QueueLimit As Integer
-    Private AlignmentBytes As Integer
+    Private LagLength As Integer
+    Private TargetCount As Integer
 
 #End Region
 
@@ -98,7 +98,7 @@ Partial Friend NotInheritable Class ExpressionParser
 
         If _errorMessage = "" Then 'No reading errors in subcommands
 
-            If FrameDelay <> AlignmentBytes Then
+            If FrameDelay <> TargetCount Then
                 _errorMessage = ReportSettings.Messages(545)
                 Return
             ElseIf FrameDelay < 1 Then 'No variables were selected, so no procesing is possible
@@ -108,7 +108,7 @@ Partial Friend NotInheritable Class ExpressionParser
 
             ReDim ExtraValues(1)
 
-            For TimeoutSeconds = 1 To AlignmentBytes
+            For TimeoutSeconds = 1 To TargetCount
 
                 ' The source is read from the parsed variable, but the result goes to this
                 ' selected column, which is restored before writing back.
@@ -181,68 +181,68 @@ Partial Friend NotInheritable Class ExpressionParser
 
     Private Sub ShiftValuesForward() 'LAG_
 
-        QueueLimit = CInt(MathHelper.ParseIntegerPart(ResourceName))
+        LagLength = CInt(MathHelper.ParseIntegerPart(ResourceName))
 
         ' The shift must leave at least one row of data.
-        If QueueLimit > FillLevel - 1 Then
+        If LagLength > FillLevel - 1 Then
             _errorMessage = ReportSettings.Messages(547)
             Return
         End If
 
-        For TableIndex = 1 To QueueLimit
-            'Store an empty value for the first QueueLimit rows
+        For TableIndex = 1 To LagLength
+            'Store an empty value for the first LagLength rows
             DeferredList(TableIndex) = -1.7E+308
 
         Next TableIndex
 
-        For TableIndex = QueueLimit + 1 To FillLevel
+        For TableIndex = LagLength + 1 To FillLevel
             ' With a lag of 2, row 3 takes row 1 and rows 1 and 2 are missing.
-            DeferredList(TableIndex) = TaskQueue(TableIndex - QueueLimit)
+            DeferredList(TableIndex) = TaskQueue(TableIndex - LagLength)
         Next TableIndex
     End Sub
 
 
     Private Sub ShiftValuesBackward() 'LEAD_
-        QueueLimit = CInt(MathHelper.ParseIntegerPart(ResourceName))
+        LagLength = CInt(MathHelper.ParseIntegerPart(ResourceName))
 
-        If QueueLimit > FillLevel - 1 Then
+        If LagLength > FillLevel - 1 Then
             _errorMessage = ReportSettings.Messages(547)
             Return
         End If
 
-        For TableIndex = FillLevel - QueueLimit + 1 To FillLevel
-            'Store an empty value for the last QueueLimit rows
+        For TableIndex = FillLevel - LagLength + 1 To FillLevel
+            'Store an empty value for the last LagLength rows
             DeferredList(TableIndex) = -1.7E+308
 
         Next TableIndex
 
-        For TableIndex = 1 To FillLevel - QueueLimit
+        For TableIndex = 1 To FillLevel - LagLength
             ' With a lead of 2 over 5 rows, row 1 takes row 3 and rows 4 and 5 are missing.
-            DeferredList(TableIndex) = TaskQueue(TableIndex + QueueLimit)
+            DeferredList(TableIndex) = TaskQueue(TableIndex + LagLength)
         Next TableIndex
     End Sub
 
 
     Private Sub ComputeWindowAverage()
-        QueueLimit = CInt(MathHelper.ParseIntegerPart(ResourceName))
+        LagLength = CInt(MathHelper.ParseIntegerPart(ResourceName))
 
-        If QueueLimit > FillLevel - 1 Then
+        If LagLength > FillLevel - 1 Then
             _errorMessage = ReportSettings.Messages(547)
             Return
         End If
 
-        For TableIndex = 1 To QueueLimit
-            'Store an empty value for the first QueueLimit rows
+        For TableIndex = 1 To LagLength
+            'Store an empty value for the first LagLength rows
             DeferredList(TableIndex) = -1.7E+308
         Next TableIndex
 
-        ' The window holds the QueueLimit rows ending at TableIndex. Starting at QueueLimit
-        ' overwrites that row's marker, so only the first QueueLimit - 1 rows stay missing. With a
+        ' The window holds the LagLength rows ending at TableIndex. Starting at LagLength
+        ' overwrites that row's marker, so only the first LagLength - 1 rows stay missing. With a
         ' window of 3, row 3 is the mean of rows 1 to 3, or of rows 1 and 3 if row 2 is missing.
-        For TableIndex = QueueLimit To FillLevel
+        For TableIndex = LagLength To FillLevel
             Density = 0
             BatchSize = 0
-            For _searchIndex = 1 To QueueLimit
+            For _searchIndex = 1 To LagLength
                 _currentValue = TaskQueue(TableIndex - _searchIndex + 1)
                 If TaskQueue(TableIndex - _searchIndex + 1) <> -1.7E+308 Then
                     BatchSize += 1
