@@ -54,7 +54,7 @@ Partial Module ColorConversion
         ReDim Tolerances.ChartOptions.Row1(Tolerances.ChartOptions.Row1Count)
         ReDim Tolerances.ChartOptions.Row2(Tolerances.ChartOptions.Row2Count)
         ReDim Tolerances.ChartOptions.Row3(Tolerances.ChartOptions.Row3Count)
-        ProcessTableThree()
+        SaveLineColumnColors()
         ' The counter carries across the three loops. Slots 1-30 use fourth argument 1, 31-60 use
         ' 2 and 61-90 use 3, each with the full palette.
         lngLineCounter = 0

@@ -343,7 +343,7 @@ Partial Module ColorConversion
         SaveLinkColor(section, key, value)
     End Sub
 
-    Public Sub ProcessTableOne()
+    Public Sub SaveLinkMatrixColors()
         Dim s2 As String
         Dim s1 As String
         Dim IntVara As Integer
@@ -359,7 +359,7 @@ Partial Module ColorConversion
         Next IntVara
     End Sub
 
-    Public Sub ProcessTableTwo()
+    Public Sub SaveLineColors()
         Dim s2 As String
         Dim s1 As String
         Dim IntVarb As Integer
@@ -375,7 +375,7 @@ Partial Module ColorConversion
         Next IntVarb
     End Sub
 
-    Public Sub ProcessTableThree()
+    Public Sub SaveLineColumnColors()
         Dim s2 As String
         Dim s1 As String
         Dim IntVarb As Integer
