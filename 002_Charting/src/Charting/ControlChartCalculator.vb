@@ -331,7 +331,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
         ' Level 1 estimates the limits and reports them; level 2 reuses its tables to draw the
         ' charts and report the exceptions.
         For Level = 1 To 2
-            Build2()
+            BuildChartData()
             BuildReportPages()
         Next
         ComputeSubgroupStatistics()

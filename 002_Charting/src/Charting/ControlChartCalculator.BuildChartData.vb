@@ -2,7 +2,7 @@ Imports System.Math
 Namespace Charting
 Partial Friend NotInheritable Class ControlChartCalculator
 
-    Private Sub Build2()
+    Private Sub BuildChartData()
         ControlChartHelpers.ComputeRowRange(_chartParams.RowStop, _chartParams.CalcRows)
         ControlChartHelpers.ComputeRowRange(_chartParams.RowStop, _chartParams.ChartRows)
         _chartParams.First = _chartParams.CalcRows.First
