@@ -1,7 +1,7 @@
 Namespace Charting
 Partial Friend NotInheritable Class CapabilityAnalyzer
 
-        Private Sub BuildReport2()
+        Private Sub WriteCapabilitySection()
             Dim notesPanel As BRAVATRO.PanelFrm = _panelForm
             RichTextHelper.AppendNote(notesPanel.RichTextBox_Notes, _captions(139))
             _heType.TitleRuler = _rulers(6)

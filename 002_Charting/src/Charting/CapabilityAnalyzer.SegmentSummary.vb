@@ -7,7 +7,7 @@ Namespace Charting
         ''' must have an entry at that index, _rulers needs at least 12 entries and _captions at
         ''' least 21. It overwrites _footnoteText, _lowerBound, _upperBound and _dataTitle.
         ''' </summary>
-        Private Sub BuildReport()
+        Private Sub WriteSegmentSummary()
 
             'Limits of the range or S chart
             If _chartParams.RangeChart = 0 Then

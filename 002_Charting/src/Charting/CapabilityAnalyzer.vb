@@ -377,7 +377,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
             For _segmentIndex = 1 To _segmentCount2
                 ComputeLimits()
             Next
-            BuildReport3()
+            RenderReport()
         Next
         RecalculateXbarAndRange()
     End Sub

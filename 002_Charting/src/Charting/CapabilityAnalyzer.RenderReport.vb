@@ -10,7 +10,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     ''' histograms with their sections, then the per-segment output for either level. The section
     ''' list is built last, after every section is written.
     ''' </summary>
-    Private Sub BuildReport3()
+    Private Sub RenderReport()
         '  This is the main output procedure for this module.
         ' Other graphs may also appear on this output.
 
@@ -160,10 +160,10 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                     _currentLabel = _captionText
                 End If
                 If (_sectionOffset <> 0) Then
-                    BuildReport()
+                    WriteSegmentSummary()
                 End If
                 If (_chartParams.showCap <> 0) Then
-                    BuildReport2()
+                    WriteCapabilitySection()
                 End If
             End If
             ' This is set on every pass for both levels, after any level 1 capability output.
