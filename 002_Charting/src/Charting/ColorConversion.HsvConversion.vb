@@ -83,7 +83,7 @@ Partial Module ColorConversion
     End Sub
 
     ''' <summary>
-    ''' Colors(4) holds hue, saturation and intensity despite the local names R, G, B; the result
+    ''' Colors(4) holds hue, saturation and intensity; the result
     ''' goes to Colors(1). Example: (0, 255, 85) gives intensity 1/3, Hold 0, boosted 1/3 × (1 +
     ''' 1/0.5) = 1, remainder 0, so RGB (255, 0, 0).
     ''' </summary>
@@ -92,36 +92,36 @@ Partial Module ColorConversion
         Dim RValue As Double
         Dim GValue As Double
         Dim BValue As Double
-        Dim R As Double
-        Dim G As Double
-        Dim B As Double
+        Dim Hue As Double
+        Dim Saturation As Double
+        Dim Intensity As Double
         Dim H As Double
         Dim Y As Double
         Dim D3 As Double
         Dim W As Double
         Dim Z As Double
         With ColorMode.Colors(4)
-            R = .Values(0) / 255
-            G = .Values(1) / 255
-            B = .Values(2) / 255
+            Hue = .Values(0) / 255
+            Saturation = .Values(1) / 255
+            Intensity = .Values(2) / 255
         End With
-        H = R * 360
+        H = Hue * 360
         ' Hue in radians; the constants below are 60°, 120° and 240°, which shift W into 0° to
         ' 120° within each sector.
-        W = R * 6.28318530717958
+        W = Hue * 6.28318530717958
         If H < 120 Then
             ' Hold is the minimum channel, I(1 − S). BValue first carries the boosted channel, and
             ' D3 takes the rest so the three sum to 3I.
-            Hold = B * (1 - G)
-            Z = G * Cos(W)
+            Hold = Intensity * (1 - Saturation)
+            Z = Saturation * Cos(W)
             Y = Cos(1.0471975511965967 - W)
             ' Guards the division by falling back to the intensity alone.
             If Y = 0 Then
-                BValue = B
+                BValue = Intensity
             Else
-                BValue = B * (1 + Z / Y)
+                BValue = Intensity * (1 + Z / Y)
             End If
-            D3 = 3 * B - (Hold + BValue)
+            D3 = 3 * Intensity - (Hold + BValue)
             ' In the 0° to 120° sector red is boosted and blue is minimum; the other sectors
             ' rotate this assignment.
             RValue = BValue
@@ -129,29 +129,29 @@ Partial Module ColorConversion
             BValue = Hold
         ElseIf H <= 240 Then
             W = W - 2.094395102393193
-            Hold = B * (1 - G)
-            Z = G * Cos(W)
+            Hold = Intensity * (1 - Saturation)
+            Z = Saturation * Cos(W)
             Y = Cos(1.0471975511965967 - W)
             If Y = 0 Then
-                BValue = B
+                BValue = Intensity
             Else
-                BValue = B * (1 + Z / Y)
+                BValue = Intensity * (1 + Z / Y)
             End If
-            D3 = 3 * B - (Hold + BValue)
+            D3 = 3 * Intensity - (Hold + BValue)
             RValue = Hold
             GValue = BValue
             BValue = D3
         Else
             W = W - 4.188790204786386
-            Hold = B * (1 - G)
-            Z = G * Cos(W)
+            Hold = Intensity * (1 - Saturation)
+            Z = Saturation * Cos(W)
             Y = Cos(1.0471975511965967 - W)
             If Y = 0 Then
-                BValue = B
+                BValue = Intensity
             Else
-                BValue = B * (1 + Z / Y)
+                BValue = Intensity * (1 + Z / Y)
             End If
-            D3 = 3 * B - (Hold + BValue)
+            D3 = 3 * Intensity - (Hold + BValue)
             RValue = D3
             GValue = Hold
             ' Keeps the boosted value as blue in the 240° to 360° sector.
