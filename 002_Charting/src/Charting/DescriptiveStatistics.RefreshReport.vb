@@ -95,7 +95,7 @@ Partial Friend NotInheritable Class DescriptiveStatistics
             Call BootstrapLimits.RunBootstrapAnalysisLegacy(GroupInfos(0), Panel)
         End If
 
-		RunTester.RunWilcoxonTest(CInt(CInt(MeanState.N)), Samples, Tolerance, WilcoxonState, Panel)
+		RunTester.RunWilcoxonTest(CInt(MeanState.N), Samples, Tolerance, WilcoxonState, Panel)
         If Rank1 Then
             Call HotellingT2Analysis.ComputeAnalysis(PlotSettings, MeanState.N, ConfidenceInterval.Tolerance, Samples, Panel)
 		End If

@@ -214,7 +214,7 @@ Partial Module ExportHelpers
                 End If
             End If
         End If
-        ApplyForwardTransform = CObj(result)
+        ApplyForwardTransform = result
     End Function
 
     ''' <summary>
@@ -278,7 +278,7 @@ Partial Module ExportHelpers
             End Select
             If transformed <> -1.7E+308 Then result = transformed
         End If
-        ApplyInverseTransform = CObj(result)
+        ApplyInverseTransform = result
     End Function
 
 End Module

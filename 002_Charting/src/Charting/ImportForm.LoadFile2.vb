@@ -445,7 +445,7 @@ Partial Friend NotInheritable Class ImportForm
         Dim lineStart As Integer, linePos As Integer, lineCount As Integer
 
         Dim sb As System.Text.StringBuilder = New System.Text.StringBuilder(Me.DataFileTextBox.Text)
-        Dim charCount As Object = sb.Length
+        Dim charCount As Integer = sb.Length
 
         For charPos As Integer = 0 To charCount - 1
             Dim ch As Char = sb(charPos)
