@@ -2,8 +2,7 @@ Namespace Charting
 Partial Friend NotInheritable Class CapabilityAnalyzer
 
         Private Sub WriteCapabilitySection()
-            Dim notesPanel As BRAVATRO.PanelFrm = _panelForm
-            RichTextHelper.AppendNote(notesPanel.RichTextBox_Notes, _captions(139))
+            RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _captions(139))
             _heType.TitleRuler = _rulers(6)
             ReportPrinter.PrintReport(_heType)
             ReportPrinter.ApplyTabsToSelection(_rulers(1), _heType)

@@ -5,12 +5,11 @@ Partial Module ContourRenderer
     Public Sub EditContourPlot(ByRef plotSubType As _ContourSubType, ByRef count As Integer, ByRef xValues() As Double, ByRef yValues() As Double, ByRef zValues() As Double, ByRef labels As LabelSubstitutesType, ByRef metaFileCount As Integer, ByRef metaFileNames() As String, ByRef editIndex As Integer, ByRef variableIndex As Integer, ByRef variables() As PlotData.VariableInfo, ByRef report As Object)
         Dim spParms As SpInParmsType
         Dim plotPoints() As PlotArrayType, pointIndex As Integer
-        Dim reportObject As Object = report
         ' The notes box is read through the late-bound property, appended to, then written back
         ' through the same property.
-        Dim notes As RichTextBox = CallByName(reportObject, StringTable2.GetText(43706), CallType.Get)
+        Dim notes As RichTextBox = CallByName(report, StringTable2.GetText(43706), CallType.Get)
         RichTextHelper.AppendNote(notes, StringTable2.GetText(533110))
-        CallByName(reportObject, StringTable2.GetText(43706), CallType.Let, notes)
+        CallByName(report, StringTable2.GetText(43706), CallType.Let, notes)
 
         ' With count of zero or less nothing happens: no note beyond the one above, no metafile
         ' name and no plot.

@@ -353,28 +353,26 @@ Partial Module ExportHelpers
     End Sub
 
     Public Sub WriteColumnStyle(ByVal column As FarPoint.Win.Spread.Column, ByVal file As DataFile)
-        Dim col As FarPoint.Win.Spread.Column = column
         ' Each record begins with the width, stored unscaled from the current DPI.
-        file.Write(CSng(DpiScaler.UnscaleByDpi(CDbl(col.Width))))
-        If col.Font IsNot Nothing Then
+        file.Write(CSng(DpiScaler.UnscaleByDpi(CDbl(column.Width))))
+        If column.Font IsNot Nothing Then
             ' This is a reference comparison, so only the control's own Font object counts as
             ' default. The default is written as a lone True flag, with no font fields.
-            If col.Font IsNot AppContext.ChartFormFactory.ActiveForm.FpSpread1.Font Then
+            If column.Font IsNot AppContext.ChartFormFactory.ActiveForm.FpSpread1.Font Then
                 file.Write(False)
-                file.Write(col.Font.Bold)
-                file.Write(col.Font.Italic)
-                file.Write(col.Font.Name)
-                file.Write(col.Font.Size)
-                file.Write(col.Font.Underline)
-                file.Write(col.Font.Strikeout)
-                file.Write(col.ForeColor.ToArgb)
+                file.Write(column.Font.Bold)
+                file.Write(column.Font.Italic)
+                file.Write(column.Font.Name)
+                file.Write(column.Font.Size)
+                file.Write(column.Font.Underline)
+                file.Write(column.Font.Strikeout)
+                file.Write(column.ForeColor.ToArgb)
             Else
                 file.Write(True)
             End If
         Else
             file.Write(True)
         End If
-        col = Nothing
     End Sub
 End Module
 End Namespace
