@@ -58,7 +58,7 @@ Partial Module KMPlotHelpers
     ''' <summary>
     ''' Shades the band between each line's upper and lower confidence limits, one band per line.
     ''' </summary>
-    Private Sub DrawConfidenceBands2(ByRef lineData() As ChartStructures.LinePlotDataType, ByVal numLines As Integer, ByRef plotLine As _
+    Private Sub ShadeConfidenceBands(ByRef lineData() As ChartStructures.LinePlotDataType, ByVal numLines As Integer, ByRef plotLine As _
         ChartStructures.LinePlotLineType, ByRef basePlotLine As ChartStructures.LinePlotLineType, ByRef meta As ChartStructures.MetaType, ByRef gr _
          As System.Drawing.Graphics)
         Dim fillFormat As ChartStructures.FillFormatStructure

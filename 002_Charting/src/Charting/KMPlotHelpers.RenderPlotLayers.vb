@@ -102,7 +102,7 @@ Partial Module KMPlotHelpers
                 'check for cancellation pending
                 If Worker.CancellationPending = True Then Exit Sub
                 If P.PlotLines(1).CLShade.Active <> _YesNo.No And Task = 12 Then
-                    DrawConfidenceBands2(PT(1).Groups, PT(1).NumGroups, P.PlotLines(1), P.PlotLines(1), P.Meta, g)
+                    ShadeConfidenceBands(PT(1).Groups, PT(1).NumGroups, P.PlotLines(1), P.PlotLines(1), P.Meta, g)
                     Exit Sub
                 End If
                 'check for cancellation pending
@@ -117,7 +117,7 @@ Partial Module KMPlotHelpers
                     'check for cancellation pending
                     If Worker.CancellationPending = True Then Exit Sub
                     If P.PlotLines(2).CLShade.Active <> _YesNo.No And Task = 10 Then
-                        DrawConfidenceBands2(PT(2).Groups, PT(2).NumGroups, P.PlotLines(2), P.PlotLines(1), P.Meta, g)
+                        ShadeConfidenceBands(PT(2).Groups, PT(2).NumGroups, P.PlotLines(2), P.PlotLines(1), P.Meta, g)
                         Exit Sub
                     End If
                     'check for cancellation pending
