@@ -2,7 +2,7 @@ Namespace Charting
 Partial Friend NotInheritable Class CombinatorialAnalyzer
 
     ''' <summary>
-    ''' The convergence check of the proportional fitting of the model (RunAnalysis2): one row per
+    ''' The convergence check of the proportional fitting of the model (IterativeProportionalFit): one row per
     ''' pass with the largest difference between observed and fitted margins (_curvatures, passes 1
     ''' to _maxCount). A fit that failed (_pivotIndex: 1 a bad margin, 2 a table too large, 3 no
     ''' convergence within _bottomIndex passes, 4 bad counts) leaves an error with its code, which

@@ -42,7 +42,7 @@ Namespace Charting
             ReDim _combinationSizes(InputSize)
             _pivotIndex = 0
             _maxCount = 0
-            RunAnalysis2()
+            IterativeProportionalFit()
             ComputeDivergence()
 
             ' BuildTables reads these results from slot 0, because it sets PendingCount to 0.
@@ -69,7 +69,7 @@ Namespace Charting
             _thickness *= 2
         End Sub
 
-        Private Sub RunAnalysis2()
+        Private Sub IterativeProportionalFit()
             If InputSize <= 0 Or _bottomIndex <= 0 Then
                 _pivotIndex = 4
                 Exit Sub
