@@ -85,7 +85,7 @@ Partial Friend NotInheritable Class DataAnalyzer
         Next DecimalPlaces
     End Sub
 
-    Private Sub OptimizeSegments()
+    Private Sub QuickTransfer()
 
         VariableCount = 0
         FieldCount = 0

@@ -124,10 +124,10 @@ Partial Friend NotInheritable Class DataAnalyzer
         ItemCount = 0
         For Degrees = 1 To StartRow
             AppHelpers.Tick()
-            Solve2()
-            ' The passes end early once ItemCount reaches the record count after Solve2.
+            OptimalTransfer()
+            ' The passes end early once ItemCount reaches the record count after OptimalTransfer.
             If ItemCount = _recordCount Then Exit For
-            OptimizeSegments()
+            QuickTransfer()
             If ProcessedCount = 2 Then Exit For
             For DecimalPlaces = 1 To ProcessedCount
                 ColumnMap(DecimalPlaces) = 0

@@ -5,7 +5,7 @@ Imports VB = Microsoft.VisualBasic
 Namespace Charting
 Partial Friend NotInheritable Class DataAnalyzer
 
-    Private Sub Solve2()
+    Private Sub OptimalTransfer()
         ' Clusters flagged in RankPositions stay in the live set for the whole pass; the end of
         ' the pass subtracts _recordCount again.
         For Me.DecimalPlaces = 1 To Me.ProcessedCount
