@@ -14,7 +14,7 @@ Partial Friend NotInheritable Class ImportForm
 			ExportHelpers.ShowStatus(StringTable2.GetText(276795), False, True)
 			Select Case ImportInfo.Type
 				Case ValueModule._FileList.ASCII_Fixed
-					LoadFile2()
+					LoadFixedWidthFile()
 					If HasError Then Exit Try
 					ImportData(True)
 				Case ValueModule._FileList.ASCII_Delimited, ValueModule._FileList.ASCII_CSV

@@ -183,7 +183,7 @@ Partial Friend NotInheritable Class ImportForm
 
             Select Case ImportInfo.Type
                 Case ValueModule._FileList.ASCII_Fixed
-                    LoadFile2()
+                    LoadFixedWidthFile()
                 Case ValueModule._FileList.ASCII_Delimited, ValueModule._FileList.ASCII_CSV
                     LoadFileData()
                 ' Standard and compressed files read nothing here; ImportData loads them through

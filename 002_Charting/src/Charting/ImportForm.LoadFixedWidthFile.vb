@@ -2,7 +2,7 @@ Namespace Charting
 Partial Friend NotInheritable Class ImportForm
     Inherits Form
 
-    Private Sub LoadFile2()
+    Private Sub LoadFixedWidthFile()
 
         'read the variable names from one portion of the file, build pointer list
         'that contains locations within lines of the file for the requested
