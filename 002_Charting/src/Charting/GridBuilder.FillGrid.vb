@@ -186,7 +186,7 @@ Partial Friend NotInheritable Class GridBuilder
 						End If
 						Cells(ColumnCursor + 1, ColumnIndex + 1 - 1) = _rowAccumulator
 					Case 12
-						Cells(ColumnCursor + 1, ColumnIndex + 1 - 1) = Codes(Buffer(ColumnCursor), ColumnMap(ColumnIndex))
+						Cells(ColumnCursor + 1, ColumnIndex + 1 - 1) = ClassificationCounts(Buffer(ColumnCursor), ColumnMap(ColumnIndex))
 				End Select
 			Next ColumnIndex
 		Next ColumnCursor

@@ -19,28 +19,28 @@ Partial Friend NotInheritable Class GridBuilder
         _firstRow = 1
         _lastRow = _rowCount
         ReDim _varValues(_totalVariables)
-        _numLoci = 0
-        ReDim _individuals(_lastRow)
+        _subjectCount = 0
+        ReDim _subjects(_lastRow)
         For PivotIndex = _firstRow To _lastRow
             If PivotIndex Mod 1000 = 0 Then
                 AppHelpers.Tick()
                 RichTextHelper.AppendNote(Panel.RichTextBox_Notes, StringTable2.GetText(268331) & PivotIndex)
             End If
             If ConditionChecker.TryAdvance(PivotIndex) Then
-                LoadPedigreeData()
+                ReadSubjectRow()
                 ' Rows with a missing state of 1 or -1 are dropped. Other nonzero states are kept
-                ' in _individuals but add nothing to the sums.
+                ' in _subjects but add nothing to the sums.
                 If Math.Abs(_missingState) <> 1 Then
-                    _numLoci = _numLoci + 1
-                    _individuals(_numLoci).ObsIndex = PivotIndex
-                    _individuals(_numLoci).MissingState = _missingState
-                    _individuals(_numLoci).AlleleIndex = _alleleIndex
+                    _subjectCount = _subjectCount + 1
+                    _subjects(_subjectCount).ObsIndex = PivotIndex
+                    _subjects(_subjectCount).MissingState = _missingState
+                    _subjects(_subjectCount).AlleleIndex = _actualGroup
                     If _missingState = 0 Then
-                        Defaults(_alleleIndex) = Defaults(_alleleIndex) + 1
+                        Defaults(_actualGroup) = Defaults(_actualGroup) + 1
                         Defaults(0) = Defaults(0) + 1
                         For InnerStep = 1 To _columnTotal
                             _currentValue = CDbl(_varValues(_factors(InnerStep).Var.VarNo))
-                            LookupTable(_alleleIndex, InnerStep) = LookupTable(_alleleIndex, InnerStep) + _currentValue
+                            LookupTable(_actualGroup, InnerStep) = LookupTable(_actualGroup, InnerStep) + _currentValue
                             LookupTable(0, InnerStep) = LookupTable(0, InnerStep) + _currentValue
                         Next InnerStep
                     End If
@@ -48,11 +48,11 @@ Partial Friend NotInheritable Class GridBuilder
             End If
         Next PivotIndex
         ' There must be at least as many kept rows as groups, or the method stops with an error.
-        If _numLoci < MaxIndex Then
+        If _subjectCount < MaxIndex Then
             _errorMessage = SectionTitles(31)
             Exit Sub
         End If
-        ReDim Preserve _individuals(_numLoci)
+        ReDim Preserve _subjects(_subjectCount)
         For _rowIndex = 0 To MaxIndex
             If Defaults(_rowIndex) > 0 Then
                 For InnerStep = 1 To _columnTotal
@@ -85,14 +85,14 @@ Partial Friend NotInheritable Class GridBuilder
         ReDim Values(_blockRows, _blockColumns)
         ReDim Weights2(_blockRows, _blockColumns)
         ReDim Factors2(_blockRows, _blockColumns)
-        For _locusIndex = 1 To _numLoci
-            If _individuals(_locusIndex).MissingState = 0 Then
+        For _subjectIndex = 1 To _subjectCount
+            If _subjects(_subjectIndex).MissingState = 0 Then
                 ' _varValues holds only the last row read, so each row is loaded again before its
                 ' deviations are taken.
-                ExportHelpers.ApplyRowValues(_individuals(_locusIndex).ObsIndex, _targetIndex, _arguments, _varValues, _missingState)
+                ExportHelpers.ApplyRowValues(_subjects(_subjectIndex).ObsIndex, _targetIndex, _arguments, _varValues, _missingState)
                 For _rowIndex = 1 To _columnTotal
                     _deviations(_rowIndex) = CDbl(_varValues(_factors(_rowIndex).Var.VarNo) - LookupTable(0, _rowIndex))
-                    _groupDeviations(_rowIndex) = CDbl(_varValues(_factors(_rowIndex).Var.VarNo) - LookupTable(_individuals(_locusIndex).AlleleIndex, _rowIndex))
+                    _groupDeviations(_rowIndex) = CDbl(_varValues(_factors(_rowIndex).Var.VarNo) - LookupTable(_subjects(_subjectIndex).AlleleIndex, _rowIndex))
                 Next _rowIndex
                 For _rowIndex = 1 To _columnTotal
                     _residual = _deviations(_rowIndex)
@@ -105,13 +105,13 @@ Partial Friend NotInheritable Class GridBuilder
                 Next _rowIndex
                 For InnerStep = 1 To _columnTotal
                     _rowAccumulator = _groupDeviations(InnerStep) * _groupDeviations(InnerStep)
-                    LookupB(_individuals(_locusIndex).AlleleIndex, InnerStep) = LookupB(_individuals(_locusIndex).AlleleIndex, InnerStep) + _rowAccumulator
+                    LookupB(_subjects(_subjectIndex).AlleleIndex, InnerStep) = LookupB(_subjects(_subjectIndex).AlleleIndex, InnerStep) + _rowAccumulator
                     ' Row 0 gets squared deviations from the grand mean. Group rows get them from
                     ' their own group mean.
                     LookupB(0, InnerStep) = LookupB(0, InnerStep) + _deviations(InnerStep) * _deviations(InnerStep)
                 Next InnerStep
             End If
-        Next _locusIndex
+        Next _subjectIndex
         For _rowIndex = 0 To MaxIndex
             ' A group with 5 rows and squared deviations summing to 8 gets an SD of sqrt(8/4) =
             ' 1.414. Groups with fewer than 2 rows get 0.

@@ -1,15 +1,15 @@
 Namespace Charting
     Partial Friend NotInheritable Class GridBuilder
-        Private Codes(,) As Integer
-        Private _alleleIndex As Integer
-        Private _locusIndex As Integer
+        Private ClassificationCounts(,) As Integer
+        Private _actualGroup As Integer
+        Private _subjectIndex As Integer
         Private _maxIndex As Integer
-        Private _bestIndex2 As Integer
+        Private _classifiedGroup As Integer
         Private _targetIndex As Integer
         Private _missingState As Integer
         Private _observedCount As Integer
-        Private _individuals() As Context.DataRecord
-        Private _numLoci As Integer
+        Private _subjects() As Context.DataRecord
+        Private _subjectCount As Integer
         Private _modelType As Integer
         Private _logWeights() As Double
         Private _normalizer As Double
@@ -23,27 +23,27 @@ Namespace Charting
         Private _scores() As Double
         Private _outcomeFactors() As StatisticalTypes.FactorType
 
-        Private Sub CountRecombinants()
+        Private Sub TallyClassifications()
             RichTextHelper.AppendNote(Panel.RichTextBox_Notes, SectionTitles(90))
             ' Clears the table before the early exit, so with no extra rows it stays all zeros.
-            ReDim Codes(MaxIndex, MaxIndex)
+            ReDim ClassificationCounts(MaxIndex, MaxIndex)
             If ExtraRows = 0 Then
                 Exit Sub
             End If
-            For _locusIndex = 1 To _numLoci
+            For _subjectIndex = 1 To _subjectCount
                 ' Skips states 1 and -1. State 2 is still scored but is left out of the tally
                 ' below.
-                If Math.Abs(_individuals(_locusIndex).MissingState) <> 1 Then
+                If Math.Abs(_subjects(_subjectIndex).MissingState) <> 1 Then
                     EvaluateRecord()
-                    If _individuals(_locusIndex).MissingState = 0 Then
-                        _alleleIndex = _individuals(_locusIndex).AlleleIndex
-                        If Not (_alleleIndex = 0) And _alleleIndex <= MaxIndex Then
-                            ' Row 0 and column 0 hold marginal totals, and Codes(0, 0) holds the
+                    If _subjects(_subjectIndex).MissingState = 0 Then
+                        _actualGroup = _subjects(_subjectIndex).AlleleIndex
+                        If Not (_actualGroup = 0) And _actualGroup <= MaxIndex Then
+                            ' Row 0 and column 0 hold marginal totals, and ClassificationCounts(0, 0) holds the
                             ' grand total of tallied records.
-                            Codes(_alleleIndex, _bestIndex2) = Codes(_alleleIndex, _bestIndex2) + 1
-                            Codes(0, _bestIndex2) = Codes(0, _bestIndex2) + 1
-                            Codes(_alleleIndex, 0) = Codes(_alleleIndex, 0) + 1
-                            Codes(0, 0) = Codes(0, 0) + 1
+                            ClassificationCounts(_actualGroup, _classifiedGroup) = ClassificationCounts(_actualGroup, _classifiedGroup) + 1
+                            ClassificationCounts(0, _classifiedGroup) = ClassificationCounts(0, _classifiedGroup) + 1
+                            ClassificationCounts(_actualGroup, 0) = ClassificationCounts(_actualGroup, 0) + 1
+                            ClassificationCounts(0, 0) = ClassificationCounts(0, 0) + 1
                         End If
                     End If
                 End If
@@ -99,16 +99,16 @@ Namespace Charting
             ' Slot 0 ends holding the best score. The strict comparison means a tie keeps the
             ' lowest group index.
             _scores(0) = _scores(1)
-            _bestIndex2 = 1
+            _classifiedGroup = 1
             For _rowIndex = 2 To MaxIndex
                 If _scores(0) < _scores(_rowIndex) Then
                     _scores(0) = _scores(_rowIndex)
-                    _bestIndex2 = _rowIndex
+                    _classifiedGroup = _rowIndex
                 End If
             Next
         End Sub
 
-        Private Sub LoadPedigreeData()
+        Private Sub ReadSubjectRow()
             ExportHelpers.ApplyRowValues(PivotIndex, _targetIndex, _arguments, _varValues, _missingState)
             If _missingState <> 0 Then
                 _anyMissing = 0
@@ -136,7 +136,7 @@ Namespace Charting
                 _savedValue = _varValues(_outcomeFactors(1).Var.VarNo)
                 ProcessRecord()
             Else
-                _alleleIndex = 0
+                _actualGroup = 0
             End If
         End Sub
     End Class

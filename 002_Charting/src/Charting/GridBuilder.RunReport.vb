@@ -70,14 +70,14 @@ Partial Friend NotInheritable Class GridBuilder
                 If Len(Printout.Footer2) > 70 Then Printout.Footer2 = ""
 
                 For _rowIndex = 1 To MaxIndex
-                    SubTotal = SubTotal + Codes(_rowIndex, _rowIndex)
+                    SubTotal = SubTotal + ClassificationCounts(_rowIndex, _rowIndex)
                 Next _rowIndex
 
-                ' Example: Codes(0,0)=100, MaxIndex=4, diagonal SubTotal=40 gives BetweenValue=75,
+                ' Example: ClassificationCounts(0,0)=100, MaxIndex=4, diagonal SubTotal=40 gives BetweenValue=75,
                 ' WithinValue=15 and Ratio=0.2.
-                Remainder = Codes(0, 0) - SubTotal
-                BetweenValue = Codes(0, 0) - (Codes(0, 0) / MaxIndex)
-                WithinValue = SubTotal - (Codes(0, 0) / MaxIndex)
+                Remainder = ClassificationCounts(0, 0) - SubTotal
+                BetweenValue = ClassificationCounts(0, 0) - (ClassificationCounts(0, 0) / MaxIndex)
+                WithinValue = SubTotal - (ClassificationCounts(0, 0) / MaxIndex)
 
                 Ratio = 0
                 ' A BetweenValue of zero or below prints a ratio of 0 instead of dividing by it.
@@ -166,8 +166,8 @@ Partial Friend NotInheritable Class GridBuilder
         ' prints nothing.
         If Layout = 13 Then
             ReportSettings.LayoutSettings.ReportStyle = 7 + Remainder
-        ElseIf _numLoci <= ReportSettings.MaxItems Then
-            ReportSettings.LayoutSettings.ReportStyle = 7 + _numLoci
+        ElseIf _subjectCount <= ReportSettings.MaxItems Then
+            ReportSettings.LayoutSettings.ReportStyle = 7 + _subjectCount
         Else
             Exit Sub
         End If
@@ -188,14 +188,14 @@ Partial Friend NotInheritable Class GridBuilder
 
         PageType.FirstSectionTitle = 1
 
-        For _locusIndex = 1 To _numLoci
+        For _subjectIndex = 1 To _subjectCount
 
             If Layout = 13 Then
                 PrintFlag = 1
                 ' In layout 13 a subject prints only when its group (AlleleIndex) differs from Which2 and is
                 ' positive. All other layouts print every subject.
-                If _individuals(_locusIndex).AlleleIndex <> _individuals(_locusIndex).Which2 Then
-                    If _individuals(_locusIndex).AlleleIndex > 0 Then PrintFlag = 0
+                If _subjects(_subjectIndex).AlleleIndex <> _subjects(_subjectIndex).Which2 Then
+                    If _subjects(_subjectIndex).AlleleIndex > 0 Then PrintFlag = 0
                 End If
             Else
                 PrintFlag = 0
@@ -213,7 +213,7 @@ Partial Friend NotInheritable Class GridBuilder
                 If Layout <= 14 Then
                     If ExtraRows > 0 Then Call StartVariables()
                 Else
-                    Call ExportHelpers.ApplyRowValues(_individuals(_locusIndex).obsIndex, _targetIndex, _arguments, _varValues, _missingState)
+                    Call ExportHelpers.ApplyRowValues(_subjects(_subjectIndex).obsIndex, _targetIndex, _arguments, _varValues, _missingState)
                     FormatVariables()
                 End If
 
@@ -221,11 +221,11 @@ Partial Friend NotInheritable Class GridBuilder
                 For _rowIndex = 1 To MaxColumn
                     If RowCounter = 0 Then
                         If _rowIndex = 1 Then
-                            ReportPrinter.BuildSectionText(0, _individuals(_locusIndex).obsIndex, 0, PageType)
+                            ReportPrinter.BuildSectionText(0, _subjects(_subjectIndex).obsIndex, 0, PageType)
                             ' Labels are cut to 9 characters.
-                            ReportPrinter.BuildSectionText(1, Left(ColumnLabels(_individuals(_locusIndex).AlleleIndex), 9), 0, PageType)
+                            ReportPrinter.BuildSectionText(1, Left(ColumnLabels(_subjects(_subjectIndex).AlleleIndex), 9), 0, PageType)
                             If Layout <= 14 Then
-                                ReportPrinter.BuildSectionText(1, Left(ColumnLabels(_individuals(_locusIndex).Which2), 9), 0, PageType)
+                                ReportPrinter.BuildSectionText(1, Left(ColumnLabels(_subjects(_subjectIndex).Which2), 9), 0, PageType)
                             End If
                         Else
                             ' Continuation sections get blank leading cells so the values stay
@@ -263,8 +263,8 @@ Partial Friend NotInheritable Class GridBuilder
                 Next _rowIndex
             End If
             ' Resetting here makes the next printed subject start with a new heading block.
-            If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Or _locusIndex = _numLoci Then _rowCount2 = 0
-        Next _locusIndex
+            If ReportSettings.LayoutSettings.CurrentCount >= ReportSettings.LayoutSettings.MaxCount Or _subjectIndex = _subjectCount Then _rowCount2 = 0
+        Next _subjectIndex
         ' The report is committed once, after all subjects are written.
         ReportPrinter.Commit(PageType)
 

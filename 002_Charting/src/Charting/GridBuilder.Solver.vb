@@ -205,7 +205,7 @@ Partial Friend NotInheritable Class GridBuilder
                 End If
             Next InnerStep
         Next PivotIndex
-        Call CountRecombinants()
+        Call TallyClassifications()
     End Sub
 
 End Class
