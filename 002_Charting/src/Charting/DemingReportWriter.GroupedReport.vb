@@ -148,7 +148,7 @@ Partial Friend NotInheritable Class DemingReportWriter
 
     End Sub
 
-    Private Sub WriteSupportVectors()
+    Private Sub WriteStorageVariables()
 
         Dim vari As Integer
 

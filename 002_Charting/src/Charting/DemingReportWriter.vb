@@ -92,7 +92,7 @@ Partial Friend NotInheritable Class DemingReportWriter
         _panelForm = Frm
         ReDim _rulers(8)
         RunRegression()
-        WriteSupportVectors()
+        WriteStorageVariables()
         WriteGroupedReport()
     End Sub
 End Class
