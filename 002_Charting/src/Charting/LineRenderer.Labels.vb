@@ -149,25 +149,25 @@ Partial Module LineRenderer
             Dim maxV As Single = MathHelper.ScaleValue(meta.AxisLoc(3), _
                                                        meta.AxisLoc(2))
 
-            Dim ridder As Double
-            Dim r2der As Double
+            Dim locationH As Double
+            Dim locationV As Double
 
             ' A location that is not numeric falls back to the middle of the reference range. For
             ' example, Minimum 0 and Maximum 10 give 5.
             If IsNumeric(textLine.LocationH(textLine.LayType)) Then
-                ridder = AxisRangeCalculator.TransformValue _
+                locationH = AxisRangeCalculator.TransformValue _
                           (CDbl(textLine.LocationH(textLine.LayType)), _
                           hAxis.Scale, hAxis.LogBaseId)
             Else
-                ridder = (hAxis.Ref.Minimum + hAxis.Ref.Maximum) / 2
+                locationH = (hAxis.Ref.Minimum + hAxis.Ref.Maximum) / 2
             End If
 
             If IsNumeric(textLine.LocationV(textLine.LayType)) Then
-                r2der = AxisRangeCalculator.TransformValue _
+                locationV = AxisRangeCalculator.TransformValue _
                                    (CDbl(textLine.LocationV(textLine.LayType)), _
                                    vAxis.Scale, vAxis.LogBaseId)
             Else
-                r2der = (vAxis.Ref.Minimum + vAxis.Ref.Maximum) / 2
+                locationV = (vAxis.Ref.Minimum + vAxis.Ref.Maximum) / 2
             End If
 
             'checks for bar direction
@@ -176,14 +176,14 @@ Partial Module LineRenderer
             ' For horizontal charts the roles swap: the vertical location value is mapped with the
             ' horizontal axis, and the horizontal location value with the vertical axis.
             If horizontal = True Then
-                posH = AxisGeometry.ToPixel(r2der, r2der,
+                posH = AxisGeometry.ToPixel(locationV, locationV,
                                             hAxis.Intercept, hAxis.Slope)
-                posV = AxisGeometry.ToPixel(ridder, ridder,
+                posV = AxisGeometry.ToPixel(locationH, locationH,
                                             vAxis.Intercept, vAxis.Slope)
             Else
-                posH = AxisGeometry.ToPixel(ridder, ridder,
+                posH = AxisGeometry.ToPixel(locationH, locationH,
                                             hAxis.Intercept, hAxis.Slope)
-                posV = AxisGeometry.ToPixel(r2der, r2der,
+                posV = AxisGeometry.ToPixel(locationV, locationV,
                                             vAxis.Intercept, vAxis.Slope)
             End If
 
