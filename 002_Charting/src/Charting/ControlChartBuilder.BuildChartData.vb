@@ -137,7 +137,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
         RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(34))
         Dim c As Integer
         If _parameters.InputType = 0 Then
-            ReDim Extras(_parameters.SubgroupSize)
+            ReDim RowValues(_parameters.SubgroupSize)
             _parameters.obscount = 0
             ReDim _points(Reserved)
             ReDim AxisLabels(Reserved)
@@ -149,7 +149,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                     RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(874208) & CStr(c))
                 End If
                 ExportHelpers.CollectMissingFlags(c, _parameters.SubgroupSize, GridCells,
-                                           EnabledFlags, Extras, Flags)
+                                           EnabledFlags, RowValues, Flags)
                 If Flags <> 0 Then
                     If _parameters.LabelVar > 0 AndAlso SampleValues(Gap).IsMissing = True Then Flags = Flags - 1
                 End If
@@ -218,7 +218,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                     ReDim Preserve _points(_pointIndex).RawData(_parameters.NumVars)
                     For LineIndex = 1 To _parameters.NumVars
                         If EnabledFlags(LineIndex) = False Then
-                            Gravity = CDbl(Extras(LineIndex))
+                            Gravity = CDbl(RowValues(LineIndex))
                             Percentiles(LineIndex) = Gravity
                             MathHelper.UpdateMinMax(Gravity, Cutoff, Deviation)
                             MathHelper.UpdateMinMax(Gravity, Signal, Noise)
@@ -322,7 +322,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                 End If
             Next c
         Else
-            ReDim Extras(Degree)
+            ReDim RowValues(Degree)
             _parameters.obscount = 0
             ' Sized to Last because at most one point is kept per row from First to Last.
             ReDim _points(_parameters.Last)
@@ -338,7 +338,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                 If ConditionChecker.TryAdvance(Repeats) = True Then
                     IsVisible = ControlChartHelpers.RowInUse(Repeats, _parameters)
                     If IsVisible = True Then
-                        ExportHelpers.ApplyRowValues(Repeats, Gap, SampleValues, Extras, Flags)
+                        ExportHelpers.ApplyRowValues(Repeats, Gap, SampleValues, RowValues, Flags)
                         'Flags currently equals the Total Number of Missing Values in This Row 
                         If Flags <> 0 Then
                             ' Missing label columns are taken off the count, so only data values
@@ -365,7 +365,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                             Phase = _points(_parameters.obscount).Segment
                             _points(_parameters.obscount).Missing = Flags
                             If _parameters.LabelVar > 0 Then
-                                TitleText = CStr(Extras(_parameters.LabelVar))
+                                TitleText = CStr(RowValues(_parameters.LabelVar))
                                 If TitleText > "" Then
                                     AxisLabels(_parameters.obscount) = TitleText
                                 Else
@@ -375,7 +375,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                                 AxisLabels(_parameters.obscount) = Format(Repeats, "")
                             End If
                             If _parameters.PointLabelVar > 0 Then
-                                TitleText = CStr(Extras(_parameters.PointLabelVar))
+                                TitleText = CStr(RowValues(_parameters.PointLabelVar))
                                 If TitleText > "" Then
                                     SeriesNames(_parameters.obscount) =
                                              TitleText
@@ -388,7 +388,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                                            StringTable2.GetText(536148)
                             End If
                             If _parameters.PointLabelUpperVar > 0 Then
-                                TitleText = CStr(Extras(_parameters.PointLabelUpperVar))
+                                TitleText = CStr(RowValues(_parameters.PointLabelUpperVar))
                                 If TitleText > "" Then
                                     SeriesNames(_parameters.obscount) =
                                              SeriesNames(_parameters.obscount) &
@@ -412,7 +412,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                                 If SampleValues(LineIndex).IsMissing = False Then
                                     ' Values are read through VarNo, so Percentiles is indexed by
                                     ' slot, not by source column.
-                                    Gravity = CDbl(Extras(SampleValues(LineIndex).VarNo))
+                                    Gravity = CDbl(RowValues(SampleValues(LineIndex).VarNo))
                                     Percentiles(LineIndex) = Gravity
                                     MathHelper.UpdateMinMax(Gravity, Cutoff, Deviation)
                                     MathHelper.UpdateMinMax(Gravity, Signal, Noise)

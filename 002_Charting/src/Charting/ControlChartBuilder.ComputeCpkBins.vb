@@ -55,16 +55,16 @@ Partial Friend NotInheritable Class ControlChartBuilder
                     ' EnabledFlags(1 To NumVars), so for input type 0 NumVars must not exceed
                     ' SubgroupSize.
                     ReDim EnabledFlags(_parameters.SubgroupSize)
-                    ExportHelpers.CollectMissingFlags(_points(_pointIndex).Row, _parameters.SubgroupSize, GridCells, EnabledFlags, Extras, Flags)
+                    ExportHelpers.CollectMissingFlags(_points(_pointIndex).Row, _parameters.SubgroupSize, GridCells, EnabledFlags, RowValues, Flags)
                 Else
-                    ExportHelpers.ApplyRowValues(_points(_pointIndex).Row, _parameters.NumVars, SampleValues, Extras, Flags)
+                    ExportHelpers.ApplyRowValues(_points(_pointIndex).Row, _parameters.NumVars, SampleValues, RowValues, Flags)
                 End If
                 For LineIndex = 1 To _parameters.NumVars
                     If _parameters.InputType = 0 Then
-                        CurrentValue = CDbl(Extras(LineIndex))
+                        CurrentValue = CDbl(RowValues(LineIndex))
                         useItem = EnabledFlags(LineIndex)
                     Else
-                        CurrentValue = CDbl(Extras(SampleValues(LineIndex).VarNo))
+                        CurrentValue = CDbl(RowValues(SampleValues(LineIndex).VarNo))
                         ' For other input types, only a value at or below -1.7E+308 is treated as
                         ' missing and skipped.
                         If CurrentValue > -1.7E+308 Then

@@ -1,6 +1,6 @@
 Namespace Charting
 Partial Friend NotInheritable Class ControlChartBuilder
-      Dim Extras As Object()
+      Dim RowValues As Object()
 
       Private Sub RunAnalysis()
             ' Column 0 of each table keeps the starting values; columns 1 to 3 are overwritten by
@@ -166,10 +166,10 @@ Partial Friend NotInheritable Class ControlChartBuilder
                                     RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(_pointIndex))
                               End If
                               If _points(_pointIndex).Segment = Phase Then
-                                    ' The row's values go into Extras. The measured variable is
+                                    ' The row's values go into RowValues. The measured variable is
                                     ' the one at SampleValues(1).VarNo.
-                                    ExportHelpers.ApplyRowValues(_points(_pointIndex).Row, _parameters.NumVars, SampleValues, Extras, Flags)
-                                    Gravity = CDbl(Extras(SampleValues(1).VarNo))
+                                    ExportHelpers.ApplyRowValues(_points(_pointIndex).Row, _parameters.NumVars, SampleValues, RowValues, Flags)
+                                    Gravity = CDbl(RowValues(SampleValues(1).VarNo))
                                     If Gravity >= Tension And Gravity <= Resolution Then
                                           XValues(Phase) += 1
                                           ZValues(Phase) += Gravity
