@@ -1,7 +1,7 @@
 Namespace Charting
 Partial Friend NotInheritable Class CorrelogramReport
 
-    Private Cache As Object()
+    Private RowCells As Object()
 
     ''' <summary>
     ''' Prints one row per lag from 0 to IterationIndex. A Bin of 0 means the page heading must be
@@ -22,30 +22,30 @@ Partial Friend NotInheritable Class CorrelogramReport
                 ReportPrinter.WriteTitle((_labels(2)), 0, Document)
                 ' The slots run from 0 to 4, and slot 0 is never filled. Headings past MatrixSize
                 ' stay Nothing, so those cells print empty.
-                ReDim Cache(4)
+                ReDim RowCells(4)
                 For Bucket = 1 To 4
                     ' Only the first four categories get a heading, whatever MatrixSize is.
                     If Bucket <= MatrixSize Then
-                        Cache(Bucket) = Categories(Bucket)
+                        RowCells(Bucket) = Categories(Bucket)
                     End If
                 Next Bucket
                 ReportPrinter.ApplyTabsToSelection(Rulers(7), Document)
                 ReportPrinter.WriteCell(ResourceStrings.GetString(807781), 0, ResourceStrings.GetString(725614), 0, "", 0, Document)
-                ReportPrinter.WriteCell(ResourceStrings.GetString(528569), 0, ResourceStrings.GetString(725633), 0, ResourceStrings.GetString(725654), 0, Cache(1), 0, Cache(2), 0, Cache(3), 0, Cache(4), 0, Document)
+                ReportPrinter.WriteCell(ResourceStrings.GetString(528569), 0, ResourceStrings.GetString(725633), 0, ResourceStrings.GetString(725654), 0, RowCells(1), 0, RowCells(2), 0, RowCells(3), 0, RowCells(4), 0, Document)
                 ReportPrinter.SetPosition(Document, 0, 0)
                 ReportPrinter.AddSection(144, 2, RunLength, Sections)
             End If
             ' Reallocating for every row clears the previous row's values. When ReducedSize is
             ' under 4, the trailing cells print empty rather than repeat the last row. ReducedSize
             ' above 4 would overrun the array.
-            ReDim Cache(4)
+            ReDim RowCells(4)
             For InnerIndex = 1 To ReducedSize
                 ' Rows 0 and 1 of Covariance are printed in their own columns, so the extra
                 ' columns start at row 2. Lag L reads column L+1, so Covariance needs at least
                 ' IterationIndex+2 columns.
-                Cache(InnerIndex) = Covariance(InnerIndex + 1, LastIndex + 1)
+                RowCells(InnerIndex) = Covariance(InnerIndex + 1, LastIndex + 1)
             Next InnerIndex
-            ReportPrinter.WriteCell(LastIndex, 0, Covariance(1, LastIndex + 1), CellWidth, Covariance(0, LastIndex + 1), CellWidth, Cache(1), CellWidth, Cache(2), CellWidth, Cache(3), CellWidth, Cache(4), CellWidth, Document)
+            ReportPrinter.WriteCell(LastIndex, 0, Covariance(1, LastIndex + 1), CellWidth, Covariance(0, LastIndex + 1), CellWidth, RowCells(1), CellWidth, RowCells(2), CellWidth, RowCells(3), CellWidth, RowCells(4), CellWidth, Document)
             ' A full page resets PageIndex and clears Bin, so the heading is repeated before the
             ' next row.
             If Tolerances.PageLayout.LineCount >= ReportSettings.LayoutSettings.MaxCount Then
