@@ -1,0 +1,219 @@
+Namespace Charting
+Partial Friend NotInheritable Class ControlChartBuilder
+      Dim RowValues As Object()
+
+      Private Sub RunAnalysis()
+            ' Column 0 of each table keeps the starting values; columns 1 to 3 are overwritten by
+            ' the trimming passes below.
+            RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(134))
+            For LineIndex = 0 To 3
+                  ChartStats(Phase, LineIndex) = BaseValues(Phase, LineIndex)
+                  ErrorMatrix(Phase, LineIndex) = BaseMeans(Phase, LineIndex)
+            Next
+            Coefficient = _parameters.ThirdMeanConstant
+            ' Each pass builds its limits from the sigma and centre left by the previous pass, so
+            ' the limits tighten as outliers are dropped. The order of the passes matters.
+            For Iteration = 1 To RowSpan
+                  If _parameters.MaxCount > 1 Then
+                        If _parameters.RangeChart = 0 Then
+                              ' Lower is the upper cut-off for a subgroup's range, or for its
+                              ' standard deviation when RangeChart is not 0. Subgroups above it
+                              ' are dropped.
+                              Lower = ChartStats(Phase, Mode) * (Mean + Norm * _parameters.ThirdMeanConstant)
+                        Else
+                              Lower = ChartStats(Phase, Mode) * (MinY + Norm * _parameters.FirstMeanConstant)
+                        End If
+                  Else
+                        Lower = ChartStats(Phase, Mode) * (Mean + Norm * _parameters.ThirdMeanConstant)
+                  End If
+                  MajorTicks = 0
+                  Epsilon = 0
+                  Radian = 0
+                  Gain = 0
+                  Attenuation = 0
+                  Lambda = Math.Sqrt(_parameters.MaxCount)
+                  ' The limits are the centre plus or minus Norm times sigma over the square root
+                  ' of the subgroup size. For example, a centre of 10, Norm 3, sigma 2 and size 4
+                  ' give limits of 7 to 13.
+                  Resolution = ErrorMatrix(Phase, 1) + Norm * ChartStats(Phase, Mode) / Lambda
+                  Tension = ErrorMatrix(Phase, 1) - Norm * ChartStats(Phase, Mode) / Lambda
+                  ColumnSpan = 0
+                  Gradient = 0
+                  CountTotal = 0
+                  If _parameters.MaxCount = 1 Then
+                        ' This marker means no in-limit value has been seen yet. The first
+                        ' in-limit value in the segment only seeds the moving range and is not
+                        ' added to the totals.
+                        Damping = -1.7E+308
+                        For _pointIndex = 1 To _parameters.obscount
+                              ' Every 1000 points this yields to the UI and logs progress.
+                              If _pointIndex Mod 1000 = 0 Then
+                                    AppHelpers.Tick()
+                                    RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(_pointIndex))
+                              End If
+                              If Phase = _points(_pointIndex).Segment Then
+                                    Stress = _points(_pointIndex).xbar
+                                    If _points(_pointIndex).xbar >= Tension And _points(_pointIndex).xbar <= Resolution Then
+                                          ' For single values, Epsilon sums the moving ranges
+                                          ' between in-limit values that follow each other.
+                                          If Not (Damping = -1.7E+308) And Not (Stress = -1.7E+308) Then
+                                                MajorTicks += 1
+                                                Epsilon += Math.Abs(Damping - Stress)
+                                                ColumnSpan += 1
+                                                Gradient += _points(_pointIndex).xbar * _points(_pointIndex).Count
+                                                CountTotal += _points(_pointIndex).Count
+                                                ' Zero standard deviations are not summed but still
+                                                ' count in MajorTicks, so they pull the average
+                                                ' down.
+                                                If _points(_pointIndex).StandardDeviation > 0 Then
+                                                      Radian += _points(_pointIndex).StandardDeviation
+                                                End If
+                                                Attenuation += _points(_pointIndex).SSTotal
+                                                Gain += _points(_pointIndex).SsTotalCount
+                                          End If
+                                    Else
+                                          ' An out-of-limit value is marked so that Damping keeps
+                                          ' the last in-limit value. The next moving range then
+                                          ' skips over the dropped point.
+                                          Stress = -1.7E+308
+                                    End If
+                                    If Stress <> -1.7E+308 Then
+                                          Damping = Stress
+                                    End If
+                              End If
+                        Next
+                  Else
+                        For _pointIndex = 1 To _parameters.obscount
+                              If _pointIndex Mod 1000 = 0 Then
+                                    AppHelpers.Tick()
+                                    RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(_pointIndex))
+                              End If
+                              If Phase = _points(_pointIndex).Segment Then
+                                    If _parameters.RangeChart = 0 Then
+                                          Angle = _points(_pointIndex).Range
+                                    Else
+                                          Angle = _points(_pointIndex).StandardDeviation
+                                    End If
+                                    If Angle > -1.7E+308 AndAlso Angle <= Lower AndAlso (_points(_pointIndex).xbar >= Tension And _points(_pointIndex).xbar <= Resolution) Then
+                                          MajorTicks += 1
+                                          Epsilon += _points(_pointIndex).Range
+                                          If _points(_pointIndex).StandardDeviation > 0 Then
+                                                Radian += _points(_pointIndex).StandardDeviation
+                                          End If
+                                          Attenuation += _points(_pointIndex).SSTotal
+                                          Gain += _points(_pointIndex).SsTotalCount
+                                          ColumnSpan += 1
+                                          Gradient += _points(_pointIndex).xbar * _points(_pointIndex).Count
+                                          CountTotal += _points(_pointIndex).Count
+                                    End If
+                              End If
+                        Next
+                  End If
+                  ' This gives the centre as a mean weighted by Count. If no subgroup passed, the
+                  ' centre is 0.
+                  If CountTotal > 0 Then
+                        Gradient /= CountTotal
+                  End If
+                  For LineIndex = 1 To 3
+                        ErrorMatrix(Phase, LineIndex) = Gradient
+                  Next
+                  AppHelpers.Tick()
+                  If MajorTicks > 0 Then
+                        Radian /= MajorTicks
+                        Epsilon /= MajorTicks
+                  Else
+                        Radian = 0
+                        Epsilon = 0
+                  End If
+                  For LineIndex = 1 To 3
+                        ProjectionMatrix(Phase, LineIndex) = Epsilon
+                        SdStats(Phase, LineIndex) = Radian
+                  Next
+                  ' The pooled sigma is the square root of SSTotal over SsTotalCount. It needs
+                  ' Gain above 1, otherwise it is set to 0.
+                  If Gain > 1 Then
+                        Shift = Attenuation / Gain
+                        ChartStats(Phase, 1) = Math.Sqrt(Shift)
+                  Else
+                        Shift = 0
+                        ChartStats(Phase, 1) = 0
+                  End If
+                  AppHelpers.Tick()
+                  ' These are sigma estimates from the average standard deviation and the average
+                  ' range. MinY and Mean must be nonzero.
+                  ChartStats(Phase, 3) = Radian / MinY
+                  ChartStats(Phase, 2) = Epsilon / Mean
+            Next
+            AppHelpers.Tick()
+            For LineIndex = 1 To 3
+                  ErrorMatrix(Phase, LineIndex) = Gradient
+            Next
+            AppHelpers.Tick()
+            ' Single values are re-estimated from the raw rows. This starts again from the base
+            ' sigma and mean, not from the trimmed values above.
+            If _parameters.MaxCount = 1 Then
+                  Density = BaseValues(Phase, 1)
+                  Porosity = BaseMeans(Phase, 1)
+                  For Iteration = 1 To RowSpan
+                        Resolution = Porosity + Norm * Density
+                        Tension = Porosity - Norm * Density
+                        YValues(Phase) = 0
+                        ZValues(Phase) = 0
+                        XValues(Phase) = 0
+                        For _pointIndex = 1 To _parameters.obscount
+                              If _pointIndex Mod 1000 = 0 Then
+                                    AppHelpers.Tick()
+                                    RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(_pointIndex))
+                              End If
+                              If _points(_pointIndex).Segment = Phase Then
+                                    ' The row's values go into RowValues. The measured variable is
+                                    ' the one at SampleValues(1).VarNo.
+                                    ExportHelpers.ApplyRowValues(_points(_pointIndex).Row, _parameters.NumVars, SampleValues, RowValues, Flags)
+                                    Gravity = CDbl(RowValues(SampleValues(1).VarNo))
+                                    If Gravity >= Tension And Gravity <= Resolution Then
+                                          XValues(Phase) += 1
+                                          ZValues(Phase) += Gravity
+                                          YValues(Phase) += Gravity * Gravity
+                                    End If
+                              End If
+                        Next
+                        AppHelpers.Tick()
+                        If XValues(Phase) > 0 Then
+                              ZValues(Phase) = ZValues(Phase) / XValues(Phase)
+                              ' This is the sample variance, found as (sum of squares minus n
+                              ' times mean squared) over (n minus 1). For example, 2, 4 and 6 give
+                              ' (56 - 48) / 2 = 4, so sigma is 2. With only one value in limits
+                              ' the divisor is 0.
+                              Dispersion = (YValues(Phase) - ZValues(Phase) * ZValues(Phase) * XValues(Phase)) / (XValues(Phase) - 1)
+                              Dispersion = Math.Sqrt(Dispersion)
+                              ' The sample deviation is divided by the unbiasing constant for the
+                              ' number of values kept.
+                              MinX = MathHelper2.UnbiasingConstant(XValues(Phase))
+                              Density = Dispersion / MinX
+                              Porosity = ZValues(Phase)
+                              ErrorMatrix(Phase, 1) = Porosity
+                              ChartStats(Phase, 1) = Density
+                              SdStats(Phase, 1) = Dispersion
+                        Else
+                              ErrorMatrix(Phase, 1) = 0
+                              ChartStats(Phase, 1) = 0
+                              SdStats(Phase, 1) = 0
+                        End If
+                  Next
+            End If
+            ' This publishes the results. Column 0 copies the base tables and columns 1 to 3 take
+            ' the trimmed results.
+            CorrelationMatrix(Phase, 0) = BaseValues(Phase, 0)
+            Heatmap(Phase, 0) = DistanceMatrix(Phase, 0)
+            MeanTable(Phase, 0) = BaseMeans(Phase, 0)
+            Matrix(Phase, 0) = CovarianceMatrix(Phase, 0)
+            For LineIndex = 1 To 3
+                  CorrelationMatrix(Phase, LineIndex) = ChartStats(Phase, LineIndex)
+                  Heatmap(Phase, LineIndex) = SdStats(Phase, LineIndex)
+                  MeanTable(Phase, LineIndex) = ErrorMatrix(Phase, LineIndex)
+                  Matrix(Phase, LineIndex) = ProjectionMatrix(Phase, LineIndex)
+            Next
+            AppHelpers.Tick()
+      End Sub
+End Class
+End Namespace

@@ -1,0 +1,202 @@
+Imports System.Math
+Namespace Charting
+Partial Friend NotInheritable Class DataAnalyzer
+
+    Private Sub Solve()
+        ReDim Coordinates(2)
+        LineThickness = 1.0E+10
+        FactorCount = 3
+        ' At least two clusters are needed, and fewer clusters than records. Otherwise FactorCount
+        ' stays 3.
+        If ProcessedCount <= 1 Or ProcessedCount >= _recordCount Then Return
+        For CurrentRow = 1 To _recordCount
+            '   some diagnostic information for the user
+            If CurrentRow Mod 1000 = 0 Then
+                AppHelpers.Tick()
+                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow) & StringTable2.GetText(975255) & CStr(SkippedCount) & StringTable2.GetText(975266) & CStr(ProcessedCount))
+            End If
+            TransformValues()
+            _records(CurrentRow).PrimaryCluster = 1 'PrimaryCluster is the cluster to which the case is to be assigned
+            _records(CurrentRow).SecondaryCluster = 2
+            For PlotIndex = 1 To 2
+                Coordinates(PlotIndex) = 0.0
+                RecordCount = 0
+                For _innerIndex = 1 To VariableTotal
+                    ' -1.7E+308 marks a missing value, so that variable is left out of the
+                    ' distance.
+                    If _values(_innerIndex) <> -1.7E+308 Then
+                        MeanSquare = _values(_innerIndex) - ValueMatrix(PlotIndex, _innerIndex)
+                        Coordinates(PlotIndex) = Coordinates(PlotIndex) + MeanSquare * MeanSquare
+                        RecordCount += 1
+                    End If
+                Next
+                ' This scales the distance up to the full variable count so rows with missing
+                ' values compare fairly. For example, a squared sum of 6 over 3 of 4 variables
+                ' gives 6 / 3 * 4 = 8.
+                Coordinates(PlotIndex) = Coordinates(PlotIndex) / RecordCount * VariableTotal
+            Next
+            ' From here on, Coordinates(1) holds the nearest distance and Coordinates(2) the
+            ' second nearest.
+            If Coordinates(1) > Coordinates(2) Then
+                _records(CurrentRow).PrimaryCluster = 2
+                _records(CurrentRow).SecondaryCluster = 1
+                MathHelper.Swap(Coordinates(1), Coordinates(2))
+            End If
+            If ProcessedCount <> 2 Then
+                For DecimalPlaces = 3 To ProcessedCount
+                    Threshold = 0.0
+                    RecordCount = 0
+                    For _innerIndex = 1 To VariableTotal
+                        If _values(_innerIndex) <> -1.7E+308 Then
+                            Minimum = _values(_innerIndex) - ValueMatrix(DecimalPlaces, _innerIndex)
+                            RecordCount += 1
+                            Threshold += Minimum * Minimum
+                            ' Stop summing once this center can no longer beat the second best.
+                            ' Scaling by VariableTotal / RecordCount is never below 1, so the
+                            ' candidate is still rejected.
+                            If Threshold >= Coordinates(2) Then Exit For
+                        End If
+                    Next
+                    Threshold = Threshold / RecordCount * VariableTotal
+                    If Threshold < Coordinates(2) Then
+                        If Threshold >= Coordinates(1) Then
+                            Coordinates(2) = Threshold
+                            _records(CurrentRow).SecondaryCluster = DecimalPlaces
+                        Else
+                            ' A new nearest center moves the old nearest down to second place.
+                            Coordinates(2) = Coordinates(1)
+                            _records(CurrentRow).SecondaryCluster = _records(CurrentRow).PrimaryCluster
+                            Coordinates(1) = Threshold
+                            _records(CurrentRow).PrimaryCluster = DecimalPlaces
+                        End If
+                    End If
+                Next
+            End If
+        Next
+        ReDim RowOrder(ProcessedCount)
+        ReDim Contingency(ProcessedCount, VariableTotal)
+        ' ReDim clears the centers so they can be rebuilt below as per-variable sums.
+        ReDim ValueMatrix(MinCases, VariableTotal)
+        For CurrentRow = 1 To _recordCount
+            If CurrentRow Mod 1000 = 0 Then
+                AppHelpers.Tick()
+                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow) & StringTable2.GetText(975255) & CStr(SkippedCount) & StringTable2.GetText(975266) & CStr(ProcessedCount))
+            End If
+            TransformValues()
+            DecimalPlaces = _records(CurrentRow).PrimaryCluster
+            RowOrder(DecimalPlaces) += 1
+            For _innerIndex = 1 To VariableTotal
+                If _values(_innerIndex) <> -1.7E+308 Then
+                    ValueMatrix(DecimalPlaces, _innerIndex) = ValueMatrix(DecimalPlaces, _innerIndex) + _values(_innerIndex)
+                    Contingency(DecimalPlaces, _innerIndex) += 1
+                End If
+            Next
+        Next
+        FactorCount = 1
+        For DecimalPlaces = 1 To ProcessedCount
+            For _innerIndex = 1 To VariableTotal
+                ' If any cluster has no observed values for a variable, both loops are forced to
+                ' end and the method returns with FactorCount = 5.
+                If Contingency(DecimalPlaces, _innerIndex) = 0 Then
+                    _innerIndex = VariableTotal
+                    DecimalPlaces = ProcessedCount
+                    FactorCount = 5
+                End If
+            Next
+        Next
+        If FactorCount = 5 Then Return
+        FactorCount = 0
+        For DecimalPlaces = 1 To ProcessedCount
+            MinOffset = RowOrder(DecimalPlaces)
+            For _innerIndex = 1 To VariableTotal
+                ' The counts are known to be nonzero here because of the check above.
+                ValueMatrix(DecimalPlaces, _innerIndex) = ValueMatrix(DecimalPlaces, _innerIndex) / Contingency(DecimalPlaces, _innerIndex)
+            Next
+            ' With n members, the factors are n/(n+1) and n/(n-1). For n = 4 these are 0.8 and
+            ' 1.333. A single-member cluster keeps the 1.0E+10 weight instead.
+            ResidualValues(DecimalPlaces) = MinOffset / (MinOffset + 1.0)
+            WeightValues(DecimalPlaces) = LineThickness
+            If MinOffset > 1.0 Then WeightValues(DecimalPlaces) = MinOffset / (MinOffset - 1.0)
+            RankPositions(DecimalPlaces) = 1
+            ColumnMap(DecimalPlaces) = -1
+        Next
+        AppHelpers.Tick()
+        ItemCount = 0
+        For Degrees = 1 To StartRow
+            AppHelpers.Tick()
+            OptimalTransfer()
+            ' The passes end early once ItemCount reaches the record count after OptimalTransfer.
+            If ItemCount = _recordCount Then Exit For
+            QuickTransfer()
+            If ProcessedCount = 2 Then Exit For
+            For DecimalPlaces = 1 To ProcessedCount
+                ColumnMap(DecimalPlaces) = 0
+            Next
+            ' FactorCount = 2 is set only when every pass runs without an early exit.
+            If Degrees = StartRow Then FactorCount = 2
+        Next
+        ChiSquare = 0.0
+        TotalValue = 0.0
+        ReDim ValueMatrix(MinCases, VariableTotal)
+        ReDim Contingency(ProcessedCount, VariableTotal)
+        For CurrentRow = 1 To _recordCount
+            If CurrentRow Mod 1000 = 0 Then
+                AppHelpers.Tick()
+                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow) & StringTable2.GetText(975255) & CStr(SkippedCount) & StringTable2.GetText(975266) & CStr(ProcessedCount))
+            End If
+            TransformValues()
+            CurrentItem = _records(CurrentRow).PrimaryCluster
+            For _innerIndex = 1 To VariableTotal
+                If _values(_innerIndex) <> -1.7E+308 Then
+                    ValueMatrix(CurrentItem, _innerIndex) = ValueMatrix(CurrentItem, _innerIndex) + _values(_innerIndex)
+                    Contingency(CurrentItem, _innerIndex) += 1
+                End If
+            Next
+        Next
+        AppHelpers.Tick()
+        For _innerIndex = 1 To VariableTotal
+            For DecimalPlaces = 1 To ProcessedCount
+                ' A cluster with no observed values for a variable keeps a zero center there.
+                If Contingency(DecimalPlaces, _innerIndex) > 0 Then
+                    ValueMatrix(DecimalPlaces, _innerIndex) = ValueMatrix(DecimalPlaces, _innerIndex) / Contingency(DecimalPlaces, _innerIndex)
+                End If
+            Next
+        Next
+        Correlation = 0.0
+        For CurrentRow = 1 To _recordCount
+            If CurrentRow Mod 1000 = 0 Then
+                AppHelpers.Tick()
+                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(CurrentRow))
+            End If
+            TransformValues()
+            StartIndex = _records(CurrentRow).PrimaryCluster
+            For RowLimit = 1 To InputPosition
+                Epsilon = 0.0
+                ClusterCount = 0
+                For _innerIndex = 1 To VariableTotal
+                    If _values(_innerIndex) <> -1.7E+308 Then
+                        MeanSquare = _values(_innerIndex) - ValueMatrix(RowLimit, _innerIndex)
+                        MeanSquare *= MeanSquare
+                        If StartIndex = RowLimit Then
+                            ChiSquare += MeanSquare
+                            TotalValue += 1
+                        End If
+                        Epsilon += MeanSquare
+                        ClusterCount += 1
+                    End If
+                Next
+                If ClusterCount > 0 Then
+                    ' Correlation ends as the largest scaled distance from any record to any of
+                    ' the first InputPosition centers.
+                    Epsilon = Sqrt(Epsilon / ClusterCount * VariableTotal)
+                    If Correlation < Epsilon Then Correlation = Epsilon
+                End If
+            Next
+        Next
+        ' This scales the within-cluster sum up to all records times all variables. For example,
+        ' 50 over 200 observed values with 100 records and 3 variables gives 50 / 200 * 300 = 75.
+        ChiSquare = ChiSquare / TotalValue * _recordCount * VariableTotal
+    End Sub
+
+End Class
+End Namespace

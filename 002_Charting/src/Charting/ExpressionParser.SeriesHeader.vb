@@ -1,0 +1,235 @@
+Namespace Charting
+Partial Friend NotInheritable Class ExpressionParser
+
+    Private Sub ParseSeriesHeader()
+
+        ProfileName = "" : ClearExtracts() 'EXTRACTS -------------
+
+        FormatHelpers.NormalizeLine(DefaultLabel, StringTable2.GetText(50052))
+
+        'CHECK PROTOTYPE: Means for VAR vvvvv* PER(nnnn) INTO varlist$
+        If GroupIndex = 1 Then
+            ' GroupIndex 1 expects a 7-character prefix and any other value an 8-character one;
+            ' the offsets below depend on these lengths.
+            If Left(DefaultLabel, 7) <> StringTable2.GetText(521236) Then
+                _errorMessage = ReportSettings.Messages(535) : Exit Sub
+            End If
+        Else
+            If Left(DefaultLabel, 8) <> StringTable2.GetText(521507) Then
+                _errorMessage = ReportSettings.Messages(536) : Exit Sub
+            End If
+        End If
+        Generation = Len(DefaultLabel)
+        If GroupIndex = 1 Then
+            ' Takes the text after the prefix and leaves off the final character, e.g. length 20
+            ' gives characters 8 to 19.
+            ConfigPath = Mid(DefaultLabel, 8, Generation - 8)
+        Else
+            ConfigPath = Mid(DefaultLabel, 9, Generation - 9)
+        End If
+        ' At least three characters are needed: a mode digit, one separator and a name.
+        If Len(ConfigPath) < 3 Then
+            _errorMessage = ReportSettings.Messages(537) : Exit Sub
+        End If
+
+        ' The first character selects what is written: 0 the value, 1 the position in its block, 2
+        ' the block number.
+        Coefficient = Int(MathHelper.ParseIntegerPart(Left(ConfigPath, 1)))
+        If Coefficient > 2 Or Coefficient < 0 Then
+            _errorMessage = ReportSettings.Messages(538) : Exit Sub
+        End If
+        ' Drops the mode digit and the character after it.
+        ConfigPath = Right(ConfigPath, Len(ConfigPath) - 2)
+        FormulaHelpers.ParseFormulaTokens(ConfigPath, SliceIndex, ValueBuffer, SocketTimeout, _errorMessage)
+        If _errorMessage > "" Then Exit Sub
+
+        'SET VARLIST IN LIST ORDER
+        ReDim TertiaryValues(SocketTimeout)
+        SliceCount = 0
+        FormulaHelpers.MergeVarNumbers(SliceCount, TargetCount, SecondaryValues, TertiaryValues)
+        FormulaHelpers.MergeVarNumbers(SliceCount, SliceIndex, ValueBuffer, TertiaryValues)
+
+        ReDim OrderIndices(SocketTimeout)
+        ' Starting at 2 leaves the first merged entry out of the row count.
+        For _searchIndex = 2 To SliceCount
+            ErrorCode = TertiaryValues(_searchIndex).VarNo
+            OrderIndices(ErrorCode) = ExportHelpers.FindLastFilledRow(ErrorCode, WeightIndex)
+            If _searchIndex = 2 Then
+                WarningCount = OrderIndices(ErrorCode)
+            Else
+                If OrderIndices(ErrorCode) > WarningCount Then WarningCount = OrderIndices(ErrorCode)
+            End If
+        Next _searchIndex
+        If WarningCount < 1 Then _errorMessage = ReportSettings.Messages(464) : Exit Sub
+        ' The output length is rows times source columns, e.g. 500 × 3 = 1500, computed in Single
+        ' so it is checked before the CInt below.
+        Bias = CSng(WarningCount) * CSng(SliceIndex)
+        If Bias > 32000 Then _errorMessage = ReportSettings.Messages(465) : Exit Sub
+
+        'READ Data INTO 2-DIMENSIONAL ARRAY xxx(iobs,ivar)
+        ReDim ObjectItems(CInt(Bias))
+        ItemCount = 0
+        For _searchIndex = 1 To SliceCount : TertiaryValues(_searchIndex).InternalType = BRAVATRO.Enums._InternalType.Text : Next _searchIndex
+
+        ' In this state only the source column numbers are recorded and no data is read.
+        If IsReady Then
+            ExportedLimit = SliceIndex : ReDim SortedOffsets(ExportedLimit)
+            For _searchIndex = 1 To ExportedLimit
+                SortedOffsets(_searchIndex) = ValueBuffer(_searchIndex).VarNo
+            Next _searchIndex
+            Exit Sub
+        End If
+
+        For TableIndex = 1 To WarningCount
+            ExportHelpers.ApplyRowValues(TableIndex, SliceCount, TertiaryValues, TaggedObjects, TableCount)
+            For LineCount = 1 To SliceIndex
+                If GroupIndex = 1 Then
+                    ' Column-major order: each source column fills a block of WarningCount rows,
+                    ' e.g. 4 rows, column 2, row 3 goes to 7.
+                    ObjectItems(TableIndex + (LineCount - 1) * WarningCount) = TaggedObjects(ValueBuffer(LineCount).VarNo)
+                Else
+                    ItemCount = ItemCount + 1
+                    ObjectItems(ItemCount) = TaggedObjects(ValueBuffer(LineCount).VarNo)
+                End If
+            Next LineCount
+        Next TableIndex
+
+        'Compute MEANS FOR VAR varlist PER nnnn
+        ScanIndex = 0 : ScanCount = 1
+        For TableIndex = 1 To CInt(Bias)
+            ScanIndex = ScanIndex + 1
+            If GroupIndex = 1 Then
+                ' ScanIndex cycles within a block and ScanCount counts blocks, e.g. block length 3
+                ' gives 1,2,3,1,2,3 and 1,1,1,2,2,2.
+                If ScanIndex > WarningCount Then ScanIndex = 1 : ScanCount = 1 + ScanCount
+            Else
+                If ScanIndex > SliceIndex Then ScanIndex = 1 : ScanCount = 1 + ScanCount
+            End If
+            Select Case Coefficient
+                Case 0
+                    TaggedObjects(SecondaryValues(1).VarNo) = ObjectItems(TableIndex)
+                Case 2
+                    TaggedObjects(SecondaryValues(1).VarNo) = ScanCount
+                Case 1
+                    TaggedObjects(SecondaryValues(1).VarNo) = ScanIndex
+            End Select
+            ExportHelpers.WriteRowValues(TableIndex, 1, SecondaryValues, TaggedObjects)
+            If TableIndex Mod 1000 = 0 Then ExportHelpers.ShowStatus(StringTable2.GetText(523289) & SecondaryValues(1).VarNo & StringTable2.GetText(523310) & TableIndex, False, True)
+        Next TableIndex
+    End Sub
+
+    Private Sub ParseExtendedHeader()
+
+        ProfileName = "" : ClearExtracts() 'EXTRACTS --------
+
+        FormatHelpers.NormalizeLine(DefaultLabel, StringTable2.GetText(50052))
+
+        'CHECK PROTOTYPE: Means for VAR* vvvvv* PER(nnnn) INTO (New*)var
+        If GroupIndex = 1 Then
+            If Left(DefaultLabel, 9) <> StringTable2.GetText(520623) Then
+                _errorMessage = ReportSettings.Messages(539) : Exit Sub
+            End If
+        Else
+            If Left(DefaultLabel, 10) <> StringTable2.GetText(520949) Then
+                _errorMessage = ReportSettings.Messages(540) : Exit Sub
+            End If
+        End If
+        Generation = Len(DefaultLabel)
+        If GroupIndex = 1 Then
+            ConfigPath = Mid(DefaultLabel, 10, Generation - 10)
+        Else
+            ConfigPath = Mid(DefaultLabel, 11, Generation - 11)
+        End If
+
+        ' The separator must follow at least one character and must not be the last character.
+        LineCount = InStr(ConfigPath, ValueModule.DefaultCode)
+        If LineCount <= 1 Or _
+           LineCount = Len(ConfigPath) Then _errorMessage = ReportSettings.Messages(541) & StringTable2.GetText(50052) & DefaultLabel : Exit Sub
+
+        Elasticity = Int(MathHelper.ParseIntegerPart(Left(ConfigPath, LineCount - 1)))
+        If Elasticity >= 1 And Elasticity <= 1000 Then
+            ChunkCount = CInt(Elasticity)
+        Else
+            _errorMessage = ReportSettings.Messages(542) & StringTable2.GetText(50052) & DefaultLabel : Exit Sub
+        End If
+        ConfigPath = Right(ConfigPath, Len(ConfigPath) - LineCount)
+
+        LineCount = InStr(ConfigPath, ValueModule.DefaultCode)
+        If LineCount <= 1 Or _
+           LineCount = Len(ConfigPath) Then _errorMessage = ReportSettings.Messages(498) & StringTable2.GetText(50052) & DefaultLabel : Exit Sub
+
+        Elasticity = Int(MathHelper.ParseIntegerPart(Left(ConfigPath, LineCount - 1)))
+        If Elasticity >= 1 And Elasticity <= 1000 Then
+            ChunkSize = CInt(Elasticity)
+        Else
+            _errorMessage = ReportSettings.Messages(499) & StringTable2.GetText(50052) & DefaultLabel : Exit Sub
+        End If
+        ConfigPath = Right(ConfigPath, Len(ConfigPath) - LineCount)
+
+        FormulaHelpers.ParseFormulaTokens(ConfigPath, SliceIndex, ValueBuffer, SocketTimeout, _errorMessage)
+        If _errorMessage > "" Then Exit Sub
+
+        ' The target must be a single name.
+        If SliceIndex > 1 Then _errorMessage = ReportSettings.Messages(500) : Exit Sub 'New var list contains more than 1 name
+
+        ReDim OrderIndices(SocketTimeout)
+        For _searchIndex = 1 To SliceIndex
+            ErrorCode = ValueBuffer(_searchIndex).VarNo
+            OrderIndices(ErrorCode) = ExportHelpers.FindLastFilledRow(ErrorCode, WeightIndex)
+            If _searchIndex = 1 Then
+                WarningCount = OrderIndices(ErrorCode)
+            Else
+                If OrderIndices(ErrorCode) < WarningCount Then WarningCount = OrderIndices(ErrorCode)
+            End If
+        Next _searchIndex
+
+        'PUT VARS INTO COLUMN ORDER
+        ValueBuffer(1).InternalType = BRAVATRO.Enums._InternalType.Text
+        ReDim TertiaryValues(SocketTimeout)
+        SliceCount = 0
+        ReDim ObjectItems(WarningCount)
+        LineCount = ValueBuffer(1).VarNo
+        ScanCount = 0 : ScanIndex = 0
+
+        ' ScanCount counts blocks of ChunkCount rows; with ChunkCount 3 and 7 rows it ends at 3,
+        ' and FillMissingRows loops that many times.
+        For TableIndex = 1 To WarningCount
+            ScanIndex = ScanIndex + 1
+            If ScanIndex = 1 Then
+                ScanCount = ScanCount + 1
+            ElseIf ScanIndex = ChunkCount Then
+                ScanIndex = 0
+            End If
+            ExportHelpers.ApplyRowValues(TableIndex, 1, ValueBuffer, TaggedObjects, TableCount)
+            ObjectItems(TableIndex) = TaggedObjects(LineCount)
+        Next TableIndex
+
+        ' Both fills read ObjectItems, WarningCount, ChunkCount and ScanCount as set above.
+        If GroupIndex = 1 Then FillBlockGrid() Else FillMissingRows()
+    End Sub
+    Private Sub FillMissingRows()
+
+        ' PaddingBottom is the running source row across all blocks.
+        PaddingBottom = 0
+        For TableIndex = 1 To ScanCount
+            For ItemCount = 1 To ChunkCount
+                PaddingBottom = PaddingBottom + 1
+                If PaddingBottom <= WarningCount Then
+                    TaggedObjects(SecondaryValues(1).VarNo) = ObjectItems(PaddingBottom)
+                Else
+                    ' Positions past the last data row get -1.7E+308, padding the final block to
+                    ' full length.
+                    TaggedObjects(SecondaryValues(1).VarNo) = -1.7E+308
+                End If
+                ' Only the value at position ChunkSize of each block is written, as row
+                ' TableIndex, e.g. ChunkCount 3, ChunkSize 2, 7 rows give source rows 2 and 5,
+                ' then the padding value. A ChunkSize above ChunkCount writes nothing.
+                If ItemCount = ChunkSize Then
+                    ExportHelpers.WriteRowValues(TableIndex, 1, SecondaryValues, TaggedObjects)
+                End If
+            Next ItemCount
+            If TableIndex Mod 1000 = 0 Then ExportHelpers.ShowStatus(StringTable2.GetText(523289) & SecondaryValues(1).VarNo & StringTable2.GetText(523310) & TableIndex, False, True)
+        Next TableIndex
+    End Sub
+End Class
+End Namespace

@@ -1,0 +1,403 @@
+Imports BRAVATRO.Enums
+Imports System.Math
+Namespace Charting
+Partial Friend NotInheritable Class ExpressionParser
+
+#Region " * * * * * * * *  Transform Commands * * * * * * * * "
+
+#Region " *** _ROWWISE ***"
+#Region " *** PrivateMembers_ROWWISE ***"
+    ' The other fields used here are declared in ExpressionParser.vb.
+    Private LagLength As Integer
+    Private TargetCount As Integer
+
+#End Region
+
+
+#End Region
+#Region " *** _COLUMNWISE ***"
+#Region " *** PrivateMembers_COLUMNWISE ***"
+#End Region
+
+    Private Sub FillBlockGrid()
+
+        'Ucitamo u prenoseci:
+        '1) broj readera:
+
+        ScanCount = 0
+
+        ' ScanCount becomes the ceiling of WarningCount / ChunkCount, e.g. 10 values in 3 chunks
+        ' gives 4 rows. ChunkCount must be positive whenever WarningCount is above zero, or this
+        ' loop never ends.
+        While ScanCount * ChunkCount < WarningCount
+            ScanCount += 1
+        End While
+        ItemCount = 0
+
+        For TableIndex = 1 To ScanCount
+
+            For ItemCount = 1 To ChunkCount
+
+                ' Values are laid out column by column: with 4 rows, item 2 of row 1 is value 5.
+                ' Slots past WarningCount are filled with the missing marker.
+                PaddingRight = TableIndex + (ItemCount - 1) * ScanCount
+
+                If PaddingRight <= WarningCount Then
+                    TaggedObjects(SecondaryValues(1).VarNo) = ObjectItems(PaddingRight)
+                Else
+                    TaggedObjects(SecondaryValues(1).VarNo) = -1.7E+308    'missing
+                End If
+
+                'Row by row !
+                If ItemCount = ChunkSize Then
+                    ExportHelpers.WriteRowValues(TableIndex, 1, SecondaryValues, TaggedObjects)
+                End If
+
+            Next ItemCount
+
+            ' Progress is reported every 1000 rows to keep the interface responsive.
+            If TableIndex Mod 1000 = 0 Then
+                ExportHelpers.ShowStatus("Reading data " & SecondaryValues(1).VarNo & " row " & TableIndex, False, True)
+            End If
+
+        Next TableIndex
+
+    End Sub
+
+    Private Sub ParseVariableSpec()
+
+        PaddingLeft = 0
+
+        For _searchIndex = 1 To ReportSettings.CommandCount
+            If ReportSettings.Commands(_searchIndex).CommandType = 1 _
+                Or ReportSettings.Commands(_searchIndex).CommandType = 3 Then
+
+                PaddingTop = Len(ReportSettings.Commands(_searchIndex).CommandName) + 1
+
+                ' Commands are checked in index order and the first name that prefixes the label
+                ' wins. PaddingTop counts the leading slash.
+                If Left(DefaultLabel, PaddingTop) = "/" & ReportSettings.Commands(_searchIndex).CommandName Then
+                    ShiftAmount = _searchIndex
+                    Exit For
+                End If
+            End If
+        Next
+
+        If ShiftAmount = 0 Then
+            _errorMessage = ReportSettings.Messages(546) & ": " & DefaultLabel
+            Return
+        Else ' Extract subcommands
+            ' Strips "/NAME" so only the subcommands remain, e.g. "/LAG 2" leaves " 2".
+            DefaultLabel = Right(DefaultLabel, Len(DefaultLabel) - PaddingTop)
+            FormatHelpers.ReplaceString(DefaultLabel, "| ")
+            FormatHelpers.ReplaceString(DefaultLabel, " |")
+        End If
+
+        _errorMessage = ""
+        FormulaHelpers.ParseFormulaTokens(DefaultLabel, FrameDelay, TertiaryValues, SocketTimeout, _errorMessage)
+
+        If _errorMessage = "" Then 'No reading errors in subcommands
+
+            If FrameDelay <> TargetCount Then
+                _errorMessage = ReportSettings.Messages(545)
+                Return
+            ElseIf FrameDelay < 1 Then 'No variables were selected, so no procesing is possible
+                _errorMessage = ReportSettings.Messages(544)
+                Return
+            End If
+
+            ReDim ExtraValues(1)
+
+            For TimeoutSeconds = 1 To TargetCount
+
+                ' The source is read from the parsed variable, but the result goes to this
+                ' selected column, which is restored before writing back.
+                AlignmentPadding = SecondaryValues(TimeoutSeconds).VarNo
+                'Reset the temporary result variable(procedure independent):
+                ExtraValues(1) = TertiaryValues(TimeoutSeconds)
+                Select Case ShiftAmount
+
+                    ' These transforms move or rank values without arithmetic, so text columns are
+                    ' kept as text.
+                    Case 44, 45, 48, 49
+                        ExtraValues(1).InternalType = _InternalType.TextOrNumeric
+                End Select
+
+                ' The arrays are 1-based and index 0 is unused.
+                ReDim DeferredList(FillLevel)
+                ReDim TaskQueue(FillLevel)
+
+                ExportHelpers.FillValueInfo(ExtraValues(1))
+                For TableIndex = 1 To FillLevel
+                    ExportHelpers.ApplyRowValues(TableIndex, 1, ExtraValues, TaggedObjects, TableCount)
+                    TaskQueue(TableIndex) = TaggedObjects(ExtraValues(1).VarNo)
+                Next
+
+                'Program transform:
+                Select Case ShiftAmount
+                    ' An error stops the whole run, so later variables stay unchanged.
+                    Case 44 : ShiftValuesForward() : If Len(_errorMessage) > 0 Then Return
+                    Case 45 : ShiftValuesBackward() : If Len(_errorMessage) > 0 Then Return
+                    Case 46 : ComputeWindowAverage() : If Len(_errorMessage) > 0 Then Return
+                    Case 47 : Prepare() : If Len(_errorMessage) > 0 Then Return
+                    Case 48 : CompactValidValues()
+                    Case 49 : AssignAverageRanks()
+                    Case 50 : ConvertRanksToNormalScores()
+                    Case 51 : Standardize()
+                    Case 113 : AssignAverageRanks()
+                End Select
+
+                ' Rows after the last filled result row are written back as missing.
+                Dim j As Integer = ExportHelpers.FindLastFilledRow(ExtraValues(1).VarNo, FillLevel)
+
+                ExtraValues(1).VarNo = AlignmentPadding
+
+                ExportHelpers.FillValueInfo(ExtraValues(1))
+
+                For TableIndex = 1 To FillLevel
+                    'Write back file content 
+                    If TableIndex <= j Then
+                        TaggedObjects(AlignmentPadding) = DeferredList(TableIndex)
+                    Else
+                        TaggedObjects(AlignmentPadding) = -1.7E+308
+                    End If
+                    ExportHelpers.WriteRowValues(TableIndex, 1, ExtraValues, TaggedObjects)
+
+                    If TableIndex Mod 1000 = 0 Then
+                        ExportHelpers.ShowStatus("Reading data " & ExtraValues(1).VarNo & " row " & TableIndex, False, True)
+                    End If
+
+                Next TableIndex
+
+            Next TimeoutSeconds
+
+            ' The buffers are shrunk only after every variable has been processed.
+            ReDim DeferredList(0)
+            ReDim TaskQueue(0)
+
+        End If
+
+    End Sub
+
+    Private Sub ShiftValuesForward() 'LAG_
+
+        LagLength = CInt(MathHelper.ParseIntegerPart(ResourceName))
+
+        ' The shift must leave at least one row of data.
+        If LagLength > FillLevel - 1 Then
+            _errorMessage = ReportSettings.Messages(547)
+            Return
+        End If
+
+        For TableIndex = 1 To LagLength
+            'Store an empty value for the first LagLength rows
+            DeferredList(TableIndex) = -1.7E+308
+
+        Next TableIndex
+
+        For TableIndex = LagLength + 1 To FillLevel
+            ' With a lag of 2, row 3 takes row 1 and rows 1 and 2 are missing.
+            DeferredList(TableIndex) = TaskQueue(TableIndex - LagLength)
+        Next TableIndex
+    End Sub
+
+
+    Private Sub ShiftValuesBackward() 'LEAD_
+        LagLength = CInt(MathHelper.ParseIntegerPart(ResourceName))
+
+        If LagLength > FillLevel - 1 Then
+            _errorMessage = ReportSettings.Messages(547)
+            Return
+        End If
+
+        For TableIndex = FillLevel - LagLength + 1 To FillLevel
+            'Store an empty value for the last LagLength rows
+            DeferredList(TableIndex) = -1.7E+308
+
+        Next TableIndex
+
+        For TableIndex = 1 To FillLevel - LagLength
+            ' With a lead of 2 over 5 rows, row 1 takes row 3 and rows 4 and 5 are missing.
+            DeferredList(TableIndex) = TaskQueue(TableIndex + LagLength)
+        Next TableIndex
+    End Sub
+
+
+    Private Sub ComputeWindowAverage()
+        LagLength = CInt(MathHelper.ParseIntegerPart(ResourceName))
+
+        If LagLength > FillLevel - 1 Then
+            _errorMessage = ReportSettings.Messages(547)
+            Return
+        End If
+
+        For TableIndex = 1 To LagLength
+            'Store an empty value for the first LagLength rows
+            DeferredList(TableIndex) = -1.7E+308
+        Next TableIndex
+
+        ' The window holds the LagLength rows ending at TableIndex. Starting at LagLength
+        ' overwrites that row's marker, so only the first LagLength - 1 rows stay missing. With a
+        ' window of 3, row 3 is the mean of rows 1 to 3, or of rows 1 and 3 if row 2 is missing.
+        For TableIndex = LagLength To FillLevel
+            Density = 0
+            BatchSize = 0
+            For _searchIndex = 1 To LagLength
+                _currentValue = TaskQueue(TableIndex - _searchIndex + 1)
+                If TaskQueue(TableIndex - _searchIndex + 1) <> -1.7E+308 Then
+                    BatchSize += 1
+                    Density += _currentValue
+                End If
+            Next _searchIndex
+            If BatchSize > 0 Then
+                Density /= BatchSize
+            Else
+                ' A window with no valid values gives a missing result, not zero.
+                Density = -1.7E+308
+            End If
+            DeferredList(TableIndex) = Density
+        Next TableIndex
+
+    End Sub
+
+    Private Sub CompactValidValues()
+        RankUtilities.SortValues(ExtraValues(1).DataType, FillLevel, TaskQueue)
+
+        ColorDepth = 0 'Number of valid values in reconstructed variable.
+
+        'Loop an original variable to find missing value:
+        For TableIndex = 1 To FillLevel
+            _isMissing = False
+
+            Select Case VarType(TaskQueue(TableIndex))
+                Case VariantType.Short, VariantType.Integer, _
+                     VariantType.Single, VariantType.Double, _
+                     VariantType.Currency, VariantType.Date
+                    If TaskQueue(TableIndex) = -1.7E+308 Then
+                        _isMissing = True
+                    End If
+                Case VariantType.String
+
+                    If TaskQueue(TableIndex) = "" Then
+                        _isMissing = True
+                    End If
+                Case Else
+                    ' Any other type, including Nothing and Boolean, counts as missing.
+                    _isMissing = True  'Protection
+            End Select
+
+            'Only if a single value is not missing:
+            If Not _isMissing Then
+                ColorDepth += 1
+                ' Valid values are packed upward in their original order, e.g. 5, missing, 7
+                ' becomes 5, 7, missing.
+                DeferredList(ColorDepth) = TaskQueue(TableIndex)
+            End If
+        Next TableIndex
+
+        'In the rest fields there are the remainings of original data vector:
+        For TableIndex = ColorDepth + 1 To FillLevel
+            DeferredList(TableIndex) = -1.7E+308
+        Next TableIndex
+    End Sub
+
+    ' The rank, normal-score and standardizing transforms. Like the other program transforms they
+    ' read the variable from TaskQueue(1..FillLevel) and write the result to DeferredList; a missing
+    ' value (-1.7E+308, text or empty) stays missing and is left out of the ranks and the moments.
+
+    ''' <summary>Reads the valid numbers of TaskQueue: their values and rows, 1-based.</summary>
+    Private Function CollectValidNumbers(ByRef values() As Double, ByRef rows() As Integer) As Integer
+        Dim n As Integer = 0
+        ReDim values(FillLevel)
+        ReDim rows(FillLevel)
+        For row As Integer = 1 To FillLevel
+            DeferredList(row) = -1.7E+308
+            Select Case VarType(TaskQueue(row))
+                Case VariantType.Short, VariantType.Integer, VariantType.Long, _
+                     VariantType.Single, VariantType.Double, VariantType.Decimal
+                    If CDbl(TaskQueue(row)) <> -1.7E+308 Then
+                        n += 1
+                        values(n) = CDbl(TaskQueue(row))
+                        rows(n) = row
+                    End If
+            End Select
+        Next row
+        Return n
+    End Function
+
+    ''' <summary>
+    ''' The ranks of the n values, ascending from 1; tied values share the mean of their ranks,
+    ''' e.g. 4, 7, 7, 9 rank 1, 2.5, 2.5, 4.
+    ''' </summary>
+    Private Function AverageRanks(ByVal n As Integer, ByVal values() As Double) As Double()
+        Dim order() As Integer = Nothing
+        Dim ranks(n) As Double
+        ReDim order(n)
+        RankUtilities.SortIndices2(n, values, order)
+        Dim first As Integer = 1
+        Do While first <= n
+            Dim last As Integer = first
+            Do While last < n AndAlso values(order(last + 1)) = values(order(first))
+                last += 1
+            Loop
+            For k As Integer = first To last
+                ranks(order(k)) = (first + last) / 2.0
+            Next k
+            first = last + 1
+        Loop
+        Return ranks
+    End Function
+
+    Private Sub AssignAverageRanks() 'RANK_
+        Dim values() As Double = Nothing
+        Dim rows() As Integer = Nothing
+        Dim n As Integer = CollectValidNumbers(values, rows)
+        Dim ranks() As Double = AverageRanks(n, values)
+        For k As Integer = 1 To n
+            DeferredList(rows(k)) = ranks(k)
+        Next k
+    End Sub
+
+    ''' <summary>
+    ''' Normal scores of the ranks (Blom): the normal quantile of (rank - 3/8) / (n + 1/4).
+    ''' </summary>
+    Private Sub ConvertRanksToNormalScores() 'NSCORE_
+        Dim values() As Double = Nothing
+        Dim rows() As Integer = Nothing
+        Dim n As Integer = CollectValidNumbers(values, rows)
+        Dim ranks() As Double = AverageRanks(n, values)
+        For k As Integer = 1 To n
+            DeferredList(rows(k)) = MathHelper2.InverseNormal((ranks(k) - 0.375) / (n + 0.25))
+        Next k
+    End Sub
+
+    ''' <summary>
+    ''' (value - mean) / standard deviation (divisor n - 1). Fewer than two values, or no spread,
+    ''' leave the variable missing.
+    ''' </summary>
+    Private Sub Standardize() 'STANDARDIZE_
+        Dim values() As Double = Nothing
+        Dim rows() As Integer = Nothing
+        Dim n As Integer = CollectValidNumbers(values, rows)
+        If n < 2 Then Return
+        Dim mean As Double = 0
+        For k As Integer = 1 To n
+            mean += values(k)
+        Next k
+        mean /= n
+        Dim ss As Double = 0
+        For k As Integer = 1 To n
+            ss += (values(k) - mean) ^ 2
+        Next k
+        Dim sd As Double = Math.Sqrt(ss / (n - 1))
+        If sd = 0 Then Return
+        For k As Integer = 1 To n
+            DeferredList(rows(k)) = (values(k) - mean) / sd
+        Next k
+    End Sub
+#End Region
+
+#End Region
+
+End Class
+End Namespace
