@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 ' The input layouts of the procedure codes listed below are not in the project's files: ButtonFactory.ParseRecord
-' (ButtonFactory.2.vb) sends each code range to the module named here, but no file holds that module or any other
+' (ButtonFactory.ParseRecord.vb) sends each code range to the module named here, but no file holds that module or any other
 ' module whose Select Case lists those codes (most of their procedures are not in the files either: see
 ' ProceduresNotInFiles.vb). Each module here is a plain stand-in. Its BuildLayout builds nothing, which is what the
 ' comment in ParseRecord says a code matched by no Case does: sRecords stays unset and N stays as it was passed in.
