@@ -263,45 +263,45 @@ Namespace Charting
 
         End Sub
 
-        Public Sub ApplyWallSettings(ByVal via As _YesNo, ByVal spt3dz As WallSettings(), ByRef lwson As NChart)
-            ' spt3dz must hold at least six entries. The settings index does not follow the wall
+        Public Sub ApplyWallSettings(ByVal autoHideWalls As _YesNo, ByVal walls As WallSettings(), ByRef chart As NChart)
+            ' walls must hold at least six entries. The settings index does not follow the wall
             ' type order, so any change must keep each index paired with its wall.
-            With spt3dz(0)
-                Dim wall As NChartWall = lwson.Wall(CType(0, ChartWallType))
-                ApplyWall(via, spt3dz(0), wall)
+            With walls(0)
+                Dim wall As NChartWall = chart.Wall(CType(0, ChartWallType))
+                ApplyWall(autoHideWalls, walls(0), wall)
             End With
 
-            With spt3dz(1)
-                Dim wall As NChartWall = lwson.Wall(CType(2, ChartWallType))
-                ApplyWall(via, spt3dz(1), wall)
+            With walls(1)
+                Dim wall As NChartWall = chart.Wall(CType(2, ChartWallType))
+                ApplyWall(autoHideWalls, walls(1), wall)
             End With
 
-            With spt3dz(2)
-                Dim wall As NChartWall = lwson.Wall(CType(4, ChartWallType))
-                ApplyWall(via, spt3dz(2), wall)
+            With walls(2)
+                Dim wall As NChartWall = chart.Wall(CType(4, ChartWallType))
+                ApplyWall(autoHideWalls, walls(2), wall)
             End With
 
-            With spt3dz(3)
-                Dim wall As NChartWall = lwson.Wall(CType(5, ChartWallType))
-                ApplyWall(via, spt3dz(3), wall)
+            With walls(3)
+                Dim wall As NChartWall = chart.Wall(CType(5, ChartWallType))
+                ApplyWall(autoHideWalls, walls(3), wall)
             End With
 
-            With spt3dz(4)
-                Dim wall As NChartWall = lwson.Wall(CType(3, ChartWallType))
-                ApplyWall(via, spt3dz(4), wall)
+            With walls(4)
+                Dim wall As NChartWall = chart.Wall(CType(3, ChartWallType))
+                ApplyWall(autoHideWalls, walls(4), wall)
             End With
 
-            With spt3dz(5)
-                Dim wall As NChartWall = lwson.Wall(CType(1, ChartWallType))
-                ApplyWall(via, spt3dz(5), wall)
+            With walls(5)
+                Dim wall As NChartWall = chart.Wall(CType(1, ChartWallType))
+                ApplyWall(autoHideWalls, walls(5), wall)
             End With
 
         End Sub
 
-        Public Sub ApplyWall(ByVal via As _YesNo, ByVal sptz As WallSettings, ByRef wall As NChartWall)
+        Public Sub ApplyWall(ByVal autoHideWalls As _YesNo, ByVal settings As WallSettings, ByRef wall As NChartWall)
 
             'Determine if the wall is visible
-            wall.VisibilityMode = If(sptz.ShowWall <> _YesNo.Yes, CType(1, WallVisibilityMode), If(via = _YesNo.Yes, CType(2, WallVisibilityMode), CType(0, WallVisibilityMode)))
+            wall.VisibilityMode = If(settings.ShowWall <> _YesNo.Yes, CType(1, WallVisibilityMode), If(autoHideWalls = _YesNo.Yes, CType(2, WallVisibilityMode), CType(0, WallVisibilityMode)))
 
             ' Hidden walls return before styling, so their border, fill and width keep whatever
             ' values they had before.
@@ -310,10 +310,10 @@ Namespace Charting
             End If
 
             'Determine the walls color and size
-            ApplyStrokeStyle(sptz.WallStyleSet.Group(sptz.WallStyleSet.Grp), wall.BorderStyle)
-            ApplyFillStyle(sptz.WallFill.Fill.SolidColor, sptz.WallFill.Transparency, wall.FillStyle)
+            ApplyStrokeStyle(settings.WallStyleSet.Group(settings.WallStyleSet.Grp), wall.BorderStyle)
+            ApplyFillStyle(settings.WallFill.Fill.SolidColor, settings.WallFill.Transparency, wall.FillStyle)
 
-            wall.Width = CSng(sptz.WallWidth)
+            wall.Width = CSng(settings.WallWidth)
 
         End Sub
 
@@ -360,34 +360,34 @@ Namespace Charting
         ' rotation, Median the elevation, Minimum the viewer rotation, StdDeviation the perspective angle,
         ' Maximum the zoom, IsIncluded fit to bounds, DisplayStyle 2-D or 3-D, Skewness, Kurtosis and Total
         ' the depth, width and height in percent.
-        Public Sub ApplyProjection(ByVal scp As ProjectionSettings, ByVal LoadSPl As Boolean, ByRef graph3D1 As NChart)
+        Public Sub ApplyProjection(ByVal projection As ProjectionSettings, ByVal LoadSPl As Boolean, ByRef graph3D1 As NChart)
             'Set the projection
             graph3D1.Projection.SetPredefinedProjection(CType(15, PredefinedProjection))
-            graph3D1.Projection.Rotation = CSng(scp.Mean)
-            graph3D1.Projection.Elevation = CSng(scp.Median)
-            graph3D1.Projection.ViewerRotation = CSng(scp.Minimum)
-            graph3D1.Projection.PerspectiveAngle = CSng(scp.StdDeviation)
-            graph3D1.Projection.Zoom = CSng(scp.Maximum)
+            graph3D1.Projection.Rotation = CSng(projection.Mean)
+            graph3D1.Projection.Elevation = CSng(projection.Median)
+            graph3D1.Projection.ViewerRotation = CSng(projection.Minimum)
+            graph3D1.Projection.PerspectiveAngle = CSng(projection.StdDeviation)
+            graph3D1.Projection.Zoom = CSng(projection.Maximum)
 
             'This control fills the inner plot bounds along the axes.
-            graph3D1.BoundsMode = If(scp.IsIncluded <> _YesNo.Yes, BoundsMode.None, BoundsMode.Fit)
+            graph3D1.BoundsMode = If(projection.IsIncluded <> _YesNo.Yes, BoundsMode.None, BoundsMode.Fit)
 
             ' This comes after the zoom is set from the zoom, so fitted bounds in 3D mode
             ' override the user's zoom with 100.
-            If scp.IsIncluded = _YesNo.Yes And scp.DisplayStyle = _Display.Show_3D Then
+            If projection.IsIncluded = _YesNo.Yes And projection.DisplayStyle = _Display.Show_3D Then
                 graph3D1.Projection.Zoom = 100
             End If
 
 
             ' Each size is a percentage of 55. For example, 100% gives 55 and 50% gives 27.5.
-            graph3D1.Depth = 55.0F * CSng(scp.Skewness / 100)
-            graph3D1.Width = 55.0F * CSng(scp.Kurtosis / 100)
-            graph3D1.Height = 55.0F * CSng(scp.Total / 100)
+            graph3D1.Depth = 55.0F * CSng(projection.Skewness / 100)
+            graph3D1.Width = 55.0F * CSng(projection.Kurtosis / 100)
+            graph3D1.Height = 55.0F * CSng(projection.Total / 100)
 
 
             ' With LoadSPl set, 3D is always enabled, whatever DisplayMode says.
             If LoadSPl = False Then
-                graph3D1.Enable3D = (scp.DisplayStyle = _Display.Show_3D)
+                graph3D1.Enable3D = (projection.DisplayStyle = _Display.Show_3D)
             Else
                 graph3D1.Enable3D = True
             End If
