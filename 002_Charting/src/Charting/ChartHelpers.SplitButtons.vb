@@ -4,12 +4,12 @@ Namespace Charting
 Partial Module ChartHelpers
 
 
-    Public Sub ConfigureSplitButton(ByRef p1 As SplitButton)
-        ApplyDropDownStyle(p1)
+    Public Sub ConfigureSplitButton(ByRef button As SplitButton)
+        ApplyDropDownStyle(button)
         Dim i As Integer
         Dim j As Integer
         Dim k As Integer
-        With p1
+        With button
             .DDWT.ButtonHeightInc = 7
             .DDWT.ButtonWidthInc = 7
             .DDWT.ButtonCount = 110
@@ -30,28 +30,28 @@ Partial Module ChartHelpers
 
         'first row
         For i = 1 To Tolerances.LayoutConstants.Row1Count
-            AxisRangeCalculator.DrawSymbolImage(0, Tolerances.LayoutConstants.Row1(i), p1.DDWT.B(i).Image)
+            AxisRangeCalculator.DrawSymbolImage(0, Tolerances.LayoutConstants.Row1(i), button.DDWT.B(i).Image)
         Next i
 
         'second row
         For j = 1 To Tolerances.LayoutConstants.Row2Count
             ' Each row continues numbering where the previous row ended, so Row1Count + Row2Count
             ' + Row3Count must not exceed ButtonCount.
-            AxisRangeCalculator.DrawSymbolImage(0, Tolerances.LayoutConstants.Row2(j), p1.DDWT.B(Tolerances.LayoutConstants.Row1Count + j).Image)
+            AxisRangeCalculator.DrawSymbolImage(0, Tolerances.LayoutConstants.Row2(j), button.DDWT.B(Tolerances.LayoutConstants.Row1Count + j).Image)
         Next j
 
         'third row
         For k = 1 To Tolerances.LayoutConstants.Row3Count
-            AxisRangeCalculator.DrawSymbolImage(0, Tolerances.LayoutConstants.Row3(k), p1.DDWT.B(Tolerances.LayoutConstants.Row1Count + Tolerances.LayoutConstants.Row2Count + k).Image)
+            AxisRangeCalculator.DrawSymbolImage(0, Tolerances.LayoutConstants.Row3(k), button.DDWT.B(Tolerances.LayoutConstants.Row1Count + Tolerances.LayoutConstants.Row2Count + k).Image)
         Next k
 
     End Sub
-    Public Sub ConfigureDropDownButton(ByRef p1 As DropDownButton)
-        ApplyDropDownStyle(p1)
+    Public Sub ConfigureDropDownButton(ByRef button As DropDownButton)
+        ApplyDropDownStyle(button)
         Dim i As Integer
         Dim j As Integer
         Dim k As Integer
-        With p1
+        With button
             .DDWT.ButtonHeightInc = 7
             .DDWT.ButtonWidthInc = 7
             .DDWT.ButtonCount = 110
@@ -72,25 +72,25 @@ Partial Module ChartHelpers
 
         'first row
         For i = 1 To Tolerances.LayoutConstants.Row1Count
-            AxisRangeCalculator.DrawSymbolImage(0, Tolerances.LayoutConstants.Row1(i), p1.DDWT.B(i).Image)
+            AxisRangeCalculator.DrawSymbolImage(0, Tolerances.LayoutConstants.Row1(i), button.DDWT.B(i).Image)
         Next i
 
         'second row
         For j = 1 To Tolerances.LayoutConstants.Row2Count
-            AxisRangeCalculator.DrawSymbolImage(0, Tolerances.LayoutConstants.Row2(j), p1.DDWT.B(Tolerances.LayoutConstants.Row1Count + j).Image)
+            AxisRangeCalculator.DrawSymbolImage(0, Tolerances.LayoutConstants.Row2(j), button.DDWT.B(Tolerances.LayoutConstants.Row1Count + j).Image)
         Next j
 
         'third row
         For k = 1 To Tolerances.LayoutConstants.Row3Count
-            AxisRangeCalculator.DrawSymbolImage(0, Tolerances.LayoutConstants.Row3(k), p1.DDWT.B(Tolerances.LayoutConstants.Row1Count + Tolerances.LayoutConstants.Row2Count + k).Image)
+            AxisRangeCalculator.DrawSymbolImage(0, Tolerances.LayoutConstants.Row3(k), button.DDWT.B(Tolerances.LayoutConstants.Row1Count + Tolerances.LayoutConstants.Row2Count + k).Image)
         Next k
 
     End Sub
-    Public Sub ConfigureSymbolSplitButton(ByRef p1 As SplitButton)
-        ApplyDropDownStyle(p1)
+    Public Sub ConfigureSymbolSplitButton(ByRef button As SplitButton)
+        ApplyDropDownStyle(button)
         Dim temp As ChartStructures.SymbolStructure
         Dim i As Integer
-        With p1
+        With button
             .DDWT.ButtonHeightInc = 1
             .DDWT.ButtonWidthInc = 1
             .DDWT.ButtonCount = Tolerances.SymbolValues.KeyCount
@@ -115,7 +115,7 @@ Partial Module ChartHelpers
         temp.BorderWidth = 0
         temp.PcntSize = 100
 
-        With p1
+        With button
             For i = 1 To Tolerances.SymbolValues.KeyCount
                 temp.Shape.Value = Tolerances.SymbolValues.KeyCodes(i)
                 AxisRangeCalculator.DrawSymbolImage(2, temp, .DDWT.B(i).Image)
@@ -125,10 +125,10 @@ Partial Module ChartHelpers
     ''' <summary>
     ''' Buttons 1 to 4 are always written, so SymbolTable2.SymbolCount must be at least 4.
     ''' </summary>
-    Public Sub ConfigureSymbolDropDownButton(ByRef p1 As DropDownButton)
-        ApplyDropDownStyle(p1)
+    Public Sub ConfigureSymbolDropDownButton(ByRef button As DropDownButton)
+        ApplyDropDownStyle(button)
         Dim temp As ChartStructures.SymbolStructure
-        With p1
+        With button
             .DDWT.ButtonHeightInc = 1
             .DDWT.ButtonWidthInc = 1
             .DDWT.ButtonCount = Tolerances.SymbolTable2.KeyCount
@@ -150,7 +150,7 @@ Partial Module ChartHelpers
         temp.BorderWidth = 0
         temp.PcntSize = 100
 
-        With p1
+        With button
             .DDWT.B(1).Text = "Name"
             temp.Shape.Value = Tolerances.SymbolTable2.KeyCodes(1)
             AxisRangeCalculator.DrawSymbolImage(2, temp, .DDWT.B(1).Image)
@@ -169,10 +169,10 @@ Partial Module ChartHelpers
         End With
     End Sub
 
-    Public Sub ConfigureWideSplitButton(ByRef p1 As SplitButton)
-        ApplyDropDownStyle(p1)
+    Public Sub ConfigureWideSplitButton(ByRef button As SplitButton)
+        ApplyDropDownStyle(button)
         Dim i As Integer
-        With p1
+        With button
             .DDWT.ButtonHeightInc = 7
             .DDWT.ButtonWidthInc = 7
             .DDWT.ButtonCount = 120
@@ -189,14 +189,14 @@ Partial Module ChartHelpers
         End With
         ' Only Row1Count buttons get images; any further slots up to ButtonCount keep none.
         For i = 1 To Tolerances.ButtonTable.Row1Count
-            AxisRangeCalculator.DrawSymbolImage(0, Tolerances.ButtonTable.Row1(i), p1.DDWT.B(i).Image)
+            AxisRangeCalculator.DrawSymbolImage(0, Tolerances.ButtonTable.Row1(i), button.DDWT.B(i).Image)
         Next
 
     End Sub
-    Public Sub ConfigureWideDropDownButton(ByRef p1 As DropDownButton)
-        ApplyDropDownStyle(p1)
+    Public Sub ConfigureWideDropDownButton(ByRef button As DropDownButton)
+        ApplyDropDownStyle(button)
         Dim i As Integer
-        With p1
+        With button
             .DDWT.ButtonHeightInc = 7
             .DDWT.ButtonWidthInc = 7
             .DDWT.ButtonCount = 120
@@ -212,7 +212,7 @@ Partial Module ChartHelpers
             ReDim .DDWT.B(.DDWT.ButtonCount)
         End With
         For i = 1 To Tolerances.ButtonTable.Row1Count
-            AxisRangeCalculator.DrawSymbolImage(0, Tolerances.ButtonTable.Row1(i), p1.DDWT.B(i).Image)
+            AxisRangeCalculator.DrawSymbolImage(0, Tolerances.ButtonTable.Row1(i), button.DDWT.B(i).Image)
         Next
 
     End Sub
@@ -222,158 +222,158 @@ Partial Module ChartHelpers
     ''' 1-based range; stops are matched by index, so the same stops stored in another order compare
     ''' unequal.
     ''' </summary>
-    Public Function GradientsEqual(ByRef p1 As ChartStructures.GradientStructure, ByRef p2 As ChartStructures.GradientStructure) As Boolean
+    Public Function GradientsEqual(ByRef first As ChartStructures.GradientStructure, ByRef second As ChartStructures.GradientStructure) As Boolean
         Dim i, j As Integer
         GradientsEqual = True
-        If p1.N <> p2.N Then
+        If first.N <> second.N Then
             GradientsEqual = False
             Exit Function
         End If
-        For i = 1 To p1.N
-            If p1.Position(i) <> p2.Position(i) Then
+        For i = 1 To first.N
+            If first.Position(i) <> second.Position(i) Then
                 GradientsEqual = False
                 Exit For
             End If
         Next
-        For j = 1 To p1.N
+        For j = 1 To first.N
             ' Comparing ToArgb values makes a named colour equal to an unnamed colour with the
             ' same ARGB, which Color equality alone would not.
-            If p1.Color(j).ToArgb <> p2.Color(j).ToArgb Then
+            If first.Color(j).ToArgb <> second.Color(j).ToArgb Then
                 GradientsEqual = False
                 Exit For
             End If
         Next
     End Function
 
-    ''' <summary>The fill of group p1 of p2 alone: group 0's fill for use1st, else the group's own.</summary>
-    Public Function ResolveFillGroup(ByVal p1 As Integer, ByVal p2 As ChartStructures.FillGroupsStructure) As ChartStructures.FillStructure
-        If p2.Group(p1).FillType = FillTypeEnum.use1st Then Return CType(p2.Group(0).Fill.Clone, ChartStructures.FillStructure)
-        Return CType(p2.Group(p1).Fill.Clone, ChartStructures.FillStructure)
+    ''' <summary>The fill of group index of fills alone: group 0's fill for use1st, else the group's own.</summary>
+    Public Function ResolveFillGroup(ByVal index As Integer, ByVal fills As ChartStructures.FillGroupsStructure) As ChartStructures.FillStructure
+        If fills.Group(index).FillType = FillTypeEnum.use1st Then Return CType(fills.Group(0).Fill.Clone, ChartStructures.FillStructure)
+        Return CType(fills.Group(index).Fill.Clone, ChartStructures.FillStructure)
     End Function
 
     ''' <summary>
     ''' Any fill type other than the three handled leaves the return value at its default.
     ''' </summary>
-    Public Function ResolveFillGroup(ByVal p1 As Integer, ByVal p2 As ChartStructures.FillGroupsStructure, ByVal p3 As ChartStructures.FillGroupsStructure) As ChartStructures.FillStructure
-        Select Case p2.Group(p1).FillType
+    Public Function ResolveFillGroup(ByVal index As Integer, ByVal fills As ChartStructures.FillGroupsStructure, ByVal lineFills As ChartStructures.FillGroupsStructure) As ChartStructures.FillStructure
+        Select Case fills.Group(index).FillType
             Case FillTypeEnum.Solid
-                Dim tempstruct As Object = p2.Group(p1).Fill.Clone
+                Dim tempstruct As Object = fills.Group(index).Fill.Clone
                 ResolveFillGroup = tempstruct
                 Exit Function
-            ' This type always takes group 0's fill, whatever p1 is.
+            ' This type always takes group 0's fill, whatever index is.
             Case FillTypeEnum.use1st
-                Dim tempstruct As Object = p2.Group(0).Fill.Clone
+                Dim tempstruct As Object = fills.Group(0).Fill.Clone
                 ResolveFillGroup = tempstruct
                 Exit Function
             Case FillTypeEnum.MatchLine
-                ' MatchLine resolves against p3 through the two-argument overload.
-                ResolveFillGroup = ResolveFillGroup(p1, p3).Clone
+                ' MatchLine resolves against lineFills through the two-argument overload.
+                ResolveFillGroup = ResolveFillGroup(index, lineFills).Clone
                 Exit Function
         End Select
     End Function
 
     ''' <summary>
-    ''' p1 is the alpha applied to every colour and must lie in 0 to 255, or Color.FromArgb throws;
-    ''' p2 needs at least N + 2 colour and position slots, or 2 and 3 when N is 0 and 1.
+    ''' alpha is applied to every colour and must lie in 0 to 255, or Color.FromArgb throws;
+    ''' blend needs at least N + 2 colour and position slots, or 2 and 3 when N is 0 and 1.
     ''' </summary>
-    Public Sub BuildColorBlendWithAlpha(ByVal p1 As Integer, ByRef p2 As Drawing2D.ColorBlend, ByRef p3 As ChartStructures.FillStructure)
+    Public Sub BuildColorBlendWithAlpha(ByVal alpha As Integer, ByRef blend As Drawing2D.ColorBlend, ByRef fill As ChartStructures.FillStructure)
         Dim i As Integer
-        Select Case p3.Gradient.N
-            ' With no stops the blend is plain white at alpha p1, from 0 to 1.
+        Select Case fill.Gradient.N
+            ' With no stops the blend is plain white at alpha alpha, from 0 to 1.
             Case 0
-                p2.Colors(0) = Color.FromArgb(p1, Color.White)
-                p2.Positions(0) = 0
-                p2.Colors(1) = Color.FromArgb(p1, Color.White)
-                p2.Positions(1) = 1
+                blend.Colors(0) = Color.FromArgb(alpha, Color.White)
+                blend.Positions(0) = 0
+                blend.Colors(1) = Color.FromArgb(alpha, Color.White)
+                blend.Positions(1) = 1
             ' A single stop becomes three equal colours at 0, 0.5 and 1, whatever that stop's own
             ' position.
             Case 1
-                p2.Colors(0) = Color.FromArgb(p1, p3.Gradient.Color(1))
-                p2.Positions(0) = 0
-                p2.Colors(1) = Color.FromArgb(p1, p3.Gradient.Color(1))
-                p2.Positions(1) = 0.5
-                p2.Colors(2) = Color.FromArgb(p1, p3.Gradient.Color(1))
-                p2.Positions(2) = 1
+                blend.Colors(0) = Color.FromArgb(alpha, fill.Gradient.Color(1))
+                blend.Positions(0) = 0
+                blend.Colors(1) = Color.FromArgb(alpha, fill.Gradient.Color(1))
+                blend.Positions(1) = 0.5
+                blend.Colors(2) = Color.FromArgb(alpha, fill.Gradient.Color(1))
+                blend.Positions(2) = 1
             Case Else
                 Dim t() As Single, temp() As Integer
                 ' Slot 0 of t stays unused so its indices match the 1-based stops handed to
                 ' SortIndex.
-                ReDim t(p3.Gradient.N)
-                For i = 1 To p3.Gradient.N
-                    t(i) = p3.Gradient.Position(i)
+                ReDim t(fill.Gradient.N)
+                For i = 1 To fill.Gradient.N
+                    t(i) = fill.Gradient.Position(i)
                 Next
-                RankUtilities.SortIndex(p3.Gradient.N, t, temp)
-                For i = 1 To p3.Gradient.N
-                    p2.Colors(i) = Color.FromArgb(p1, p3.Gradient.Color(temp(i)))
-                    p2.Positions(i) = p3.Gradient.Position(temp(i))
+                RankUtilities.SortIndex(fill.Gradient.N, t, temp)
+                For i = 1 To fill.Gradient.N
+                    blend.Colors(i) = Color.FromArgb(alpha, fill.Gradient.Color(temp(i)))
+                    blend.Positions(i) = fill.Gradient.Position(temp(i))
                 Next
                 ' The first and last ranked colours are repeated at 0 and 1 so the blend always
                 ' spans the whole range, whatever the stored positions; N stops fill N + 2 slots,
                 ' so 3 stops use slots 0 to 4.
-                p2.Colors(0) = Color.FromArgb(p1, p3.Gradient.Color(temp(1)))
-                p2.Positions(0) = 0
-                p2.Colors(p3.Gradient.N + 1) = Color.FromArgb(p1, p3.Gradient.Color(temp(p3.Gradient.N)))
-                p2.Positions(p3.Gradient.N + 1) = 1
+                blend.Colors(0) = Color.FromArgb(alpha, fill.Gradient.Color(temp(1)))
+                blend.Positions(0) = 0
+                blend.Colors(fill.Gradient.N + 1) = Color.FromArgb(alpha, fill.Gradient.Color(temp(fill.Gradient.N)))
+                blend.Positions(fill.Gradient.N + 1) = 1
         End Select
     End Sub
 
     ''' <summary>
-    ''' Same layout as BuildColorBlendWithAlpha without the alpha change; p1 needs N + 2 slots and N
+    ''' Same layout as BuildColorBlendWithAlpha without the alpha change; blend needs N + 2 slots and N
     ''' must be at least 1, since temp(1) is read.
     ''' </summary>
-    Public Sub BuildColorBlendFromFill(ByRef p1 As Drawing2D.ColorBlend, ByRef p2 As ChartStructures.FillStructure)
+    Public Sub BuildColorBlendFromFill(ByRef blend As Drawing2D.ColorBlend, ByRef fill As ChartStructures.FillStructure)
         Dim t() As Single, temp() As Integer
         Dim i As Integer
-        ReDim t(p2.Gradient.N)
-        For i = 1 To p2.Gradient.N
-            t(i) = p2.Gradient.Position(i)
+        ReDim t(fill.Gradient.N)
+        For i = 1 To fill.Gradient.N
+            t(i) = fill.Gradient.Position(i)
         Next
-        RankUtilities.SortIndex(p2.Gradient.N, t, temp)
-        For i = 1 To p2.Gradient.N
-            p1.Colors(i) = p2.Gradient.Color(temp(i))
-            p1.Positions(i) = p2.Gradient.Position(temp(i))
+        RankUtilities.SortIndex(fill.Gradient.N, t, temp)
+        For i = 1 To fill.Gradient.N
+            blend.Colors(i) = fill.Gradient.Color(temp(i))
+            blend.Positions(i) = fill.Gradient.Position(temp(i))
         Next
-        p1.Colors(0) = p2.Gradient.Color(temp(1))
-        p1.Positions(0) = 0
-        p1.Colors(p2.Gradient.N + 1) = p2.Gradient.Color(temp(p2.Gradient.N))
-        p1.Positions(p2.Gradient.N + 1) = 1
+        blend.Colors(0) = fill.Gradient.Color(temp(1))
+        blend.Positions(0) = 0
+        blend.Colors(fill.Gradient.N + 1) = fill.Gradient.Color(temp(fill.Gradient.N))
+        blend.Positions(fill.Gradient.N + 1) = 1
     End Sub
     ''' <summary>
     ''' Same as BuildColorBlendFromFill but reads the gradient directly; the same sizing rule
     ''' applies.
     ''' </summary>
-    Public Sub BuildColorBlendFromGradient(ByRef p1 As Drawing2D.ColorBlend, ByRef p2 As ChartStructures.GradientStructure)
+    Public Sub BuildColorBlendFromGradient(ByRef blend As Drawing2D.ColorBlend, ByRef gradient As ChartStructures.GradientStructure)
         Dim i As Integer
         Dim t() As Single, temp() As Integer
-        ReDim t(p2.N)
-        For i = 1 To p2.N
-            t(i) = p2.Position(i)
+        ReDim t(gradient.N)
+        For i = 1 To gradient.N
+            t(i) = gradient.Position(i)
         Next
-        RankUtilities.SortIndex(p2.N, t, temp)
-        For i = 1 To p2.N
-            p1.Colors(i) = p2.Color(temp(i))
-            p1.Positions(i) = p2.Position(temp(i))
+        RankUtilities.SortIndex(gradient.N, t, temp)
+        For i = 1 To gradient.N
+            blend.Colors(i) = gradient.Color(temp(i))
+            blend.Positions(i) = gradient.Position(temp(i))
         Next
-        p1.Colors(0) = p2.Color(temp(1))
-        p1.Positions(0) = 0
-        p1.Colors(p2.N + 1) = p2.Color(temp(p2.N))
-        p1.Positions(p2.N + 1) = 1
+        blend.Colors(0) = gradient.Color(temp(1))
+        blend.Positions(0) = 0
+        blend.Colors(gradient.N + 1) = gradient.Color(temp(gradient.N))
+        blend.Positions(gradient.N + 1) = 1
     End Sub
 
     ''' <summary>
-    ''' Indices outside 1 to 110 leave p2 unchanged; 95 loads Row3(5).
+    ''' Indices outside 1 to 110 leave fill unchanged; 95 loads Row3(5).
     ''' </summary>
-    Public Sub LoadFillByIndex(ByVal p1 As Integer, ByRef p2 As ChartStructures.FillStructure)
-        Select Case p1
+    Public Sub LoadFillByIndex(ByVal index As Integer, ByRef fill As ChartStructures.FillStructure)
+        Select Case index
             Case 1 To 70
-                p2 = Tolerances.ButtonLayoutCounts.Row1(p1).Clone
-                ColorConversion.PushFill(p2)
+                fill = Tolerances.ButtonLayoutCounts.Row1(index).Clone
+                ColorConversion.PushFill(fill)
             Case 71 To 90
-                p2 = Tolerances.ButtonLayoutCounts.Row2(p1 - 70).Clone
-                ColorConversion.PushFill(p2)
+                fill = Tolerances.ButtonLayoutCounts.Row2(index - 70).Clone
+                ColorConversion.PushFill(fill)
             Case 91 To 110
-                p2 = Tolerances.ButtonLayoutCounts.Row3(p1 - 90).Clone
-                ColorConversion.PushFill(p2)
+                fill = Tolerances.ButtonLayoutCounts.Row3(index - 90).Clone
+                ColorConversion.PushFill(fill)
         End Select
     End Sub
 
@@ -388,22 +388,22 @@ Partial Module ChartHelpers
     ''' <summary>
     ''' The literal bounds assume Row1Count is 120 and Row2Count is 20, while the offsets use the
     ''' counts themselves; change both together. With those counts, 150 loads Row3(10), and indices
-    ''' outside 1 to 160 leave p2 unchanged.
+    ''' outside 1 to 160 leave line unchanged.
     ''' </summary>
-    Public Sub LoadLineByIndex(ByVal p1 As Integer, ByRef p2 As ChartStructures.LineStructure)
-        Select Case p1
+    Public Sub LoadLineByIndex(ByVal index As Integer, ByRef line As ChartStructures.LineStructure)
+        Select Case index
             Case 1 To 120
-                With Tolerances.ChartOptions.Row1(p1)
-                    CopyLine(p2, .Fill, .Style, .Transparency)
+                With Tolerances.ChartOptions.Row1(index)
+                    CopyLine(line, .Fill, .Style, .Transparency)
                 End With
             Case 121 To 140
-                With Tolerances.ChartOptions.Row2(p1 - Tolerances.ChartOptions.Row1Count)
-                    CopyLine(p2, .Fill, .Style, .Transparency)
+                With Tolerances.ChartOptions.Row2(index - Tolerances.ChartOptions.Row1Count)
+                    CopyLine(line, .Fill, .Style, .Transparency)
                 End With
 
             Case 141 To 160
-                With Tolerances.ChartOptions.Row3(p1 - Tolerances.ChartOptions.Row1Count - Tolerances.ChartOptions.Row2Count)
-                    CopyLine(p2, .Fill, .Style, .Transparency)
+                With Tolerances.ChartOptions.Row3(index - Tolerances.ChartOptions.Row1Count - Tolerances.ChartOptions.Row2Count)
+                    CopyLine(line, .Fill, .Style, .Transparency)
                 End With
         End Select
     End Sub
