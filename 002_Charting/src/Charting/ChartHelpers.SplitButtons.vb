@@ -257,13 +257,11 @@ Partial Module ChartHelpers
     Public Function ResolveFillGroup(ByVal index As Integer, ByVal fills As ChartStructures.FillGroupsStructure, ByVal lineFills As ChartStructures.FillGroupsStructure) As ChartStructures.FillStructure
         Select Case fills.Group(index).FillType
             Case FillTypeEnum.Solid
-                Dim tempstruct As Object = fills.Group(index).Fill.Clone
-                ResolveFillGroup = tempstruct
+                ResolveFillGroup = fills.Group(index).Fill.Clone
                 Exit Function
             ' This type always takes group 0's fill, whatever index is.
             Case FillTypeEnum.use1st
-                Dim tempstruct As Object = fills.Group(0).Fill.Clone
-                ResolveFillGroup = tempstruct
+                ResolveFillGroup = fills.Group(0).Fill.Clone
                 Exit Function
             Case FillTypeEnum.MatchLine
                 ' MatchLine resolves against lineFills through the two-argument overload.
