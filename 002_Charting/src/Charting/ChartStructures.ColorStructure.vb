@@ -133,31 +133,31 @@ Partial Module ChartStructures
 		Public Version As Integer, N As Integer
 		Public Color() As System.Drawing.Color, Position() As Single
 
-		Friend Sub Deserialize(ByVal d As String)
-			'Input d = GSF$
+		Friend Sub Deserialize(ByVal text As String)
+			'Input text = GSF$
 
-			'Read the structure from a file string d.
+			'Read the structure from a file string text.
 
-			Dim e() As String
-			Dim f As Integer, g As Integer, i As Integer
+			Dim fields() As String
+			Dim fieldCount As Integer, fieldIndex As Integer, i As Integer
 
-			ReDim e(0)
-			e(0) = ""
-			' Fields are read from e(1) on: Version, N, then N pairs of position and ARGB colour.
+			ReDim fields(0)
+			fields(0) = ""
+			' Fields are read from fields(1) on: Version, N, then N pairs of position and ARGB colour.
 			' For N = 3 that is 2 + 2 * 3 = 8 fields.
-			f = LineParser.ParseFields(d, ReportSettings.GradientDelimiter, e)
+			fieldCount = LineParser.ParseFields(text, ReportSettings.GradientDelimiter, fields)
 			' With one field or none there is no stop count to read, so a black-to-white gradient
 			' is used instead.
-			If f <= 1 Then 'just a skeleton file 
+			If fieldCount <= 1 Then 'just a skeleton file 
 				Initialize(System.Drawing.Color.Black, System.Drawing.Color.White)
 				Exit Sub
 			End If
 
-			g = 0
-			g = g + 1 : Version = CInt(ColorConversion.ToDouble2(e(g)))
+			fieldIndex = 0
+			fieldIndex = fieldIndex + 1 : Version = CInt(ColorConversion.ToDouble2(fields(fieldIndex)))
 			' CInt rounds to the nearest integer, with halves going to the even number, so a field
 			' of 2.5 gives 2.
-			g = g + 1 : N = CInt(ColorConversion.ToDouble2(e(g)))
+			fieldIndex = fieldIndex + 1 : N = CInt(ColorConversion.ToDouble2(fields(fieldIndex)))
 
 			' A stop count of zero or less falls back the same way as an empty string.
 			If N < 1 Then
@@ -167,8 +167,8 @@ Partial Module ChartStructures
 
 			ReDim Position(N), Color(N)
 			For i = 1 To N
-				g = g + 1 : Position(i) = CSng(ColorConversion.ToDouble2(e(g)))
-				g = g + 1 : Color(i) = System.Drawing.Color.FromArgb(CInt(ColorConversion.ToDouble2(e(g))))
+				fieldIndex = fieldIndex + 1 : Position(i) = CSng(ColorConversion.ToDouble2(fields(fieldIndex)))
+				fieldIndex = fieldIndex + 1 : Color(i) = System.Drawing.Color.FromArgb(CInt(ColorConversion.ToDouble2(fields(fieldIndex))))
 			Next
 
 		End Sub
@@ -220,13 +220,13 @@ Partial Module ChartStructures
 		End Function
 
 		'Overloaded Friend Sub-----------------------------------
-		Friend Sub Initialize(ByVal d As Integer, ByVal e As Integer, ByVal g As Integer)
+		Friend Sub Initialize(ByVal argb1 As Integer, ByVal argb2 As Integer, ByVal argb3 As Integer)
 			Version = 0
 			N = 3
 			ReDim Color(N)
-			Color(1) = System.Drawing.Color.FromArgb(d)
-			Color(2) = System.Drawing.Color.FromArgb(e)
-			Color(3) = System.Drawing.Color.FromArgb(g)
+			Color(1) = System.Drawing.Color.FromArgb(argb1)
+			Color(2) = System.Drawing.Color.FromArgb(argb2)
+			Color(3) = System.Drawing.Color.FromArgb(argb3)
 			ReDim Position(N)
 			Position(1) = 0.0
 			Position(2) = 0.5
@@ -236,14 +236,14 @@ Partial Module ChartStructures
 		''' <summary>
 		''' The four stops are spaced at about thirds: 0, 0.33, 0.67 and 1.
 		''' </summary>
-		Friend Sub Initialize(ByVal d As Integer, ByVal e As Integer, ByVal g As Integer, ByVal i As Integer)
+		Friend Sub Initialize(ByVal argb1 As Integer, ByVal argb2 As Integer, ByVal argb3 As Integer, ByVal argb4 As Integer)
 			Version = 0
 			N = 4
 			ReDim Color(N)
-			Color(1) = System.Drawing.Color.FromArgb(d)
-			Color(2) = System.Drawing.Color.FromArgb(e)
-			Color(3) = System.Drawing.Color.FromArgb(g)
-			Color(4) = System.Drawing.Color.FromArgb(i)
+			Color(1) = System.Drawing.Color.FromArgb(argb1)
+			Color(2) = System.Drawing.Color.FromArgb(argb2)
+			Color(3) = System.Drawing.Color.FromArgb(argb3)
+			Color(4) = System.Drawing.Color.FromArgb(argb4)
 			ReDim Position(N)
 			Position(1) = 0.0
 			Position(2) = 0.33
@@ -252,32 +252,32 @@ Partial Module ChartStructures
 		End Sub
 
 		''' <summary>
-		''' A two-stop gradient from d at position 0 to e at position 1.
+		''' A two-stop gradient from color1 at position 0 to color2 at position 1.
 		''' </summary>
-		Friend Sub Initialize(ByVal d As System.Drawing.Color, ByVal e As System.Drawing.Color)
+		Friend Sub Initialize(ByVal color1 As System.Drawing.Color, ByVal color2 As System.Drawing.Color)
 			Version = 0
 			N = 2
 			ReDim Color(N)
-			Color(1) = d
-			Color(2) = e
+			Color(1) = color1
+			Color(2) = color2
 			ReDim Position(N)
 			Position(1) = 0.0
 			Position(2) = 1.0
 		End Sub
 
-		''' <summary>A gradient of one color: both stops d.</summary>
-		Friend Sub Initialize(ByVal d As System.Drawing.Color)
-			Initialize(d, d)
+		''' <summary>A gradient of one color: both stops color.</summary>
+		Friend Sub Initialize(ByVal color As System.Drawing.Color)
+			Initialize(color, color)
 		End Sub
 
-		Friend Sub Initialize(ByVal d As System.Drawing.Color, ByVal e As System.Drawing.Color, ByVal g As System.Drawing.Color, ByVal i As System.Drawing.Color)
+		Friend Sub Initialize(ByVal color1 As System.Drawing.Color, ByVal color2 As System.Drawing.Color, ByVal color3 As System.Drawing.Color, ByVal color4 As System.Drawing.Color)
 			Version = 0
 			N = 4
 			ReDim Color(N)
-			Color(1) = d
-			Color(2) = e
-			Color(3) = g
-			Color(4) = i
+			Color(1) = color1
+			Color(2) = color2
+			Color(3) = color3
+			Color(4) = color4
 			ReDim Position(N)
 			Position(1) = 0.0
 			Position(2) = 0.33

@@ -51,56 +51,56 @@ Partial Module ChartStructures
 		''' gives a solid white fill. Parse, ParseText, LoadFromString, assignFromInputString,
 		''' Char2Object, Set_Fill and SetValues with a string are the same reading.
 		''' </summary>
-		Friend Sub Deserialize(ByVal d As String)
-			Dim e() As String
-			Dim f As Integer, g As Integer
+		Friend Sub Deserialize(ByVal text As String)
+			Dim fields() As String
+			Dim fieldCount As Integer, fieldIndex As Integer
 
-			ReDim e(0)
-			e(0) = ""
-			f = LineParser.ParseFields(d, ReportSettings.FillDelimiter, e)
-			If f <= 7 Then
+			ReDim fields(0)
+			fields(0) = ""
+			fieldCount = LineParser.ParseFields(text, ReportSettings.FillDelimiter, fields)
+			If fieldCount <= 7 Then
 				Initialize(Color.White)
 				Exit Sub
 			End If
 
-			g = 0
-			g = g + 1 : Version = CInt(ColorConversion.ToDouble2(e(g)))
-			g = g + 1 : BrushType = CInt(ColorConversion.ToDouble2(e(g)))
-			g = g + 1 : GradientType = CInt(ColorConversion.ToDouble2(e(g)))
-			g = g + 1 : Angle = CSng(ColorConversion.ToDouble2(e(g)))
-			g = g + 1 : Center.X = CSng(ColorConversion.ToDouble2(e(g)))
-			g = g + 1 : Center.Y = CSng(ColorConversion.ToDouble2(e(g)))
-			g = g + 1 : SolidColor = Color.FromArgb(CInt(ColorConversion.ToDouble2(e(g))))
-			g = g + 1 : Gradient.Deserialize(e(g))
+			fieldIndex = 0
+			fieldIndex = fieldIndex + 1 : Version = CInt(ColorConversion.ToDouble2(fields(fieldIndex)))
+			fieldIndex = fieldIndex + 1 : BrushType = CInt(ColorConversion.ToDouble2(fields(fieldIndex)))
+			fieldIndex = fieldIndex + 1 : GradientType = CInt(ColorConversion.ToDouble2(fields(fieldIndex)))
+			fieldIndex = fieldIndex + 1 : Angle = CSng(ColorConversion.ToDouble2(fields(fieldIndex)))
+			fieldIndex = fieldIndex + 1 : Center.X = CSng(ColorConversion.ToDouble2(fields(fieldIndex)))
+			fieldIndex = fieldIndex + 1 : Center.Y = CSng(ColorConversion.ToDouble2(fields(fieldIndex)))
+			fieldIndex = fieldIndex + 1 : SolidColor = Color.FromArgb(CInt(ColorConversion.ToDouble2(fields(fieldIndex))))
+			fieldIndex = fieldIndex + 1 : Gradient.Deserialize(fields(fieldIndex))
 			Initialized = True
 		End Sub
 
-		Friend Sub Set_Fill(ByVal d As String)
-			Deserialize(d)
+		Friend Sub Set_Fill(ByVal text As String)
+			Deserialize(text)
 		End Sub
 
-		Friend Sub Parse(ByVal d As String)
-			Deserialize(d)
+		Friend Sub Parse(ByVal text As String)
+			Deserialize(text)
 		End Sub
 
-		Friend Sub ParseText(ByVal d As String)
-			Deserialize(d)
+		Friend Sub ParseText(ByVal text As String)
+			Deserialize(text)
 		End Sub
 
-		Friend Sub LoadFromString(ByVal d As String)
-			Deserialize(d)
+		Friend Sub LoadFromString(ByVal text As String)
+			Deserialize(text)
 		End Sub
 
-		Friend Sub assignFromInputString(ByVal d As String)
-			Deserialize(d)
+		Friend Sub assignFromInputString(ByVal text As String)
+			Deserialize(text)
 		End Sub
 
-		Friend Sub Char2Object(ByVal d As String)
-			Deserialize(d)
+		Friend Sub Char2Object(ByVal text As String)
+			Deserialize(text)
 		End Sub
 
-		Friend Sub SetValues(ByVal d As String)
-			Deserialize(d)
+		Friend Sub SetValues(ByVal text As String)
+			Deserialize(text)
 		End Sub
 
 		''' <summary>
@@ -264,19 +264,19 @@ Partial Module ChartStructures
 		Public Q95 As Double, Q90 As Double, Q75 As Double, Q50 As Double, Q25 As Double, Q10 As Double, Q5 As Double
 		Public LowerAdjacent As Double, LowerSevere As Double
 		Public Mean As Double
-		Friend Sub Deserialize(ByVal d As String)
+		Friend Sub Deserialize(ByVal text As String)
 
-			Dim e() As String
-			Dim f As Integer, g As Integer
+			Dim fields() As String
+			Dim fieldCount As Integer, fieldIndex As Integer
 
-			'Read the structure from a file string d.
+			'Read the structure from a file string text.
 
-			ReDim e(0)
-			e(0) = ""
-			f = LineParser.ParseFields(d, ReportSettings.SummaryDelimiter, e)
+			ReDim fields(0)
+			fields(0) = ""
+			fieldCount = LineParser.ParseFields(text, ReportSettings.SummaryDelimiter, fields)
 			' A full record has nine fields. With eight or fewer, the nine stored fields are
 			' zeroed and every other field keeps its current value.
-			If f <= 8 Then 'just a skeleton file 
+			If fieldCount <= 8 Then 'just a skeleton file 
 				Version = 0
 				OuterFence = 0.0
 				InnerFence = 0.0
@@ -289,16 +289,16 @@ Partial Module ChartStructures
 				Exit Sub
 			End If
 
-			g = 0
-			g = g + 1 : Version = CInt(ColorConversion.ToDouble2(e(g)))
-			g = g + 1 : OuterFence = CDbl(ColorConversion.ToDouble2(e(g)))
-			g = g + 1 : InnerFence = CDbl(ColorConversion.ToDouble2(e(g)))
-			g = g + 1 : Percentile = CInt(ColorConversion.ToDouble2(e(g)))
-			g = g + 1 : UpperAdjacent = CDbl(ColorConversion.ToDouble2(e(g)))
-			g = g + 1 : Q75 = CDbl(ColorConversion.ToDouble2(e(g)))
-			g = g + 1 : Q50 = CDbl(ColorConversion.ToDouble2(e(g)))
-			g = g + 1 : Q25 = CDbl(ColorConversion.ToDouble2(e(g)))
-			g = g + 1 : LowerAdjacent = CDbl(ColorConversion.ToDouble2(e(g)))
+			fieldIndex = 0
+			fieldIndex = fieldIndex + 1 : Version = CInt(ColorConversion.ToDouble2(fields(fieldIndex)))
+			fieldIndex = fieldIndex + 1 : OuterFence = CDbl(ColorConversion.ToDouble2(fields(fieldIndex)))
+			fieldIndex = fieldIndex + 1 : InnerFence = CDbl(ColorConversion.ToDouble2(fields(fieldIndex)))
+			fieldIndex = fieldIndex + 1 : Percentile = CInt(ColorConversion.ToDouble2(fields(fieldIndex)))
+			fieldIndex = fieldIndex + 1 : UpperAdjacent = CDbl(ColorConversion.ToDouble2(fields(fieldIndex)))
+			fieldIndex = fieldIndex + 1 : Q75 = CDbl(ColorConversion.ToDouble2(fields(fieldIndex)))
+			fieldIndex = fieldIndex + 1 : Q50 = CDbl(ColorConversion.ToDouble2(fields(fieldIndex)))
+			fieldIndex = fieldIndex + 1 : Q25 = CDbl(ColorConversion.ToDouble2(fields(fieldIndex)))
+			fieldIndex = fieldIndex + 1 : LowerAdjacent = CDbl(ColorConversion.ToDouble2(fields(fieldIndex)))
 
 		End Sub
 
@@ -338,19 +338,19 @@ Partial Module ChartStructures
 		Public Italics As Integer
 		Public Size As Integer
 		Public Underline As Integer
-		Friend Sub Deserialize(ByVal d As String)
+		Friend Sub Deserialize(ByVal text As String)
 
-			'Input d = FTF$
+			'Input text = FTF$
 
-			Dim e() As String
-			Dim f As Integer, g As Integer
+			Dim fields() As String
+			Dim fieldCount As Integer, fieldIndex As Integer
 
-			ReDim e(0)
-			e(0) = ""
-			f = LineParser.ParseFields(d, ReportSettings.FontDelimiter, e)
+			ReDim fields(0)
+			fields(0) = ""
+			fieldCount = LineParser.ParseFields(text, ReportSettings.FontDelimiter, fields)
 			' An empty or one-field string gives a 10-point Times New Roman font with every other
 			' field zeroed.
-			If f <= 1 Then 'just a skeleton file 
+			If fieldCount <= 1 Then 'just a skeleton file 
 				Version = 0
 				Angle = 0
 				Bold = 0
@@ -363,18 +363,18 @@ Partial Module ChartStructures
 				Exit Sub
 			End If
 
-			g = 0
-			g = g + 1 : Version = CInt(ColorConversion.ToDouble2(e(g)))
-			g = g + 1 : Angle = CInt(ColorConversion.ToDouble2(e(g)))
-			g = g + 1 : Bold = CInt(ColorConversion.ToDouble2(e(g)))
+			fieldIndex = 0
+			fieldIndex = fieldIndex + 1 : Version = CInt(ColorConversion.ToDouble2(fields(fieldIndex)))
+			fieldIndex = fieldIndex + 1 : Angle = CInt(ColorConversion.ToDouble2(fields(fieldIndex)))
+			fieldIndex = fieldIndex + 1 : Bold = CInt(ColorConversion.ToDouble2(fields(fieldIndex)))
 			' FontName is taken as raw text, not a number. It is written unescaped, so a name
 			' containing FontDelimiter would shift every later field.
-			g = g + 1 : FontName = e(g)
-			g = g + 1 : ScreenFontNumber = CInt(ColorConversion.ToDouble2(e(g)))
-			g = g + 1 : PrinterFontNumber = CInt(ColorConversion.ToDouble2(e(g)))
-			g = g + 1 : Italics = CInt(ColorConversion.ToDouble2(e(g)))
-			g = g + 1 : Size = CInt(ColorConversion.ToDouble2(e(g)))
-			g = g + 1 : Underline = CInt(ColorConversion.ToDouble2(e(g)))
+			fieldIndex = fieldIndex + 1 : FontName = fields(fieldIndex)
+			fieldIndex = fieldIndex + 1 : ScreenFontNumber = CInt(ColorConversion.ToDouble2(fields(fieldIndex)))
+			fieldIndex = fieldIndex + 1 : PrinterFontNumber = CInt(ColorConversion.ToDouble2(fields(fieldIndex)))
+			fieldIndex = fieldIndex + 1 : Italics = CInt(ColorConversion.ToDouble2(fields(fieldIndex)))
+			fieldIndex = fieldIndex + 1 : Size = CInt(ColorConversion.ToDouble2(fields(fieldIndex)))
+			fieldIndex = fieldIndex + 1 : Underline = CInt(ColorConversion.ToDouble2(fields(fieldIndex)))
 
 		End Sub
 
