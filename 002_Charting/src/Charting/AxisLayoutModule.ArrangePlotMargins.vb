@@ -6,7 +6,7 @@ Partial Module AxisLayoutModule
     ''' the same way. Index 0 is left, 1 right, 2 bottom and 3 top in the Meta arrays. Results are
     ''' written back into d's Meta, Legend and Axis fields, and e is passed on for text measurement.
     ''' </summary>
-    Private Sub ArrangePlotMargins(ByRef d As QCPlotType, ByRef e As Graphics)
+    Private Sub ArrangePlotMargins(ByRef plot As QCPlotType, ByRef gr As Graphics)
         ' ************************************************************************************
         ' *********    INITIALIZE LAYOUT PARAMETERS AND FORMAT NON-DATA LABELS   *************
         ' ************************************************************************************
@@ -15,7 +15,7 @@ Partial Module AxisLayoutModule
         Dim LeftLabWidth, LeftLabHeight, RightLabWidth, RightLabHeight As Integer
         Dim LeftCtrWidth, LeftCtrHeight, RightCtrWidth, RightCtrHeight As Integer
 
-        With d
+        With plot
             ' Copied first so the flags in Meta match this layout's axis lines.
             .Meta.iAxisActive(2) = .Axis(2).Line.Active
             .Meta.iAxisActive(3) = .Axis(3).Line.Active
@@ -29,8 +29,8 @@ Partial Module AxisLayoutModule
 
             ' FINISH DRAWING THE TITLES SHARING THE BOTTOM
             .Meta.AxisLoc(2) = .PD.Margin(2)
-            AxisRangeCalculator.ReserveLabelSpace(.Meta.AxisLoc(2), .Meta.Title1(2), e, .Labs.Title1(2))
-            AxisRangeCalculator.ReserveLabelSpace(.Meta.AxisLoc(2), .Meta.Title2(2), e, .Labs.Title2(2))
+            AxisRangeCalculator.ReserveLabelSpace(.Meta.AxisLoc(2), .Meta.Title1(2), gr, .Labs.Title1(2))
+            AxisRangeCalculator.ReserveLabelSpace(.Meta.AxisLoc(2), .Meta.Title2(2), gr, .Labs.Title2(2))
 
             ' Finish drawing the legend when it is located at the bottom
 
@@ -53,21 +53,21 @@ Partial Module AxisLayoutModule
             End If
 XXX:
             ' FORMAT THE LABEL
-            AxisRangeCalculator.ReserveLabelSpace(.Meta.AxisLoc(2), .Meta.AxisLabelLoc(2), e, .Axis(2).Label)
+            AxisRangeCalculator.ReserveLabelSpace(.Meta.AxisLoc(2), .Meta.AxisLabelLoc(2), gr, .Axis(2).Label)
 
             ' SPACE FOR THE REFERENCE LINE AXIS LABEL IF VALID
             With .Axis(2)
                 If .Ref.Active Then
                     If .Ref.Label.Rotation(.Ref.Label.LayType) = eRT.Norm Then
-                        d.Meta.AxisLoc(2) += .Ref.LabHeight
+                        plot.Meta.AxisLoc(2) += .Ref.LabHeight
                     Else
                         Angle = 90 - Math.Abs(.Ref.Label.Rotation(.Ref.Label.LayType))
                         ' Vertical room for a tilted label is the width times cos(90 - |rotation|)
                         ' plus half the height times sin(90 - |rotation|). For rotation 30, width
                         ' 40 and height 10: Angle is 60, so 40 × 0.5 + 5 × 0.866 ≈ 24.3.
-                        d.Meta.AxisLoc(2) += .Ref.LabWidth * GeometryUtil.CosDegrees(Angle) + .Ref.LabHeight / 2 * GeometryUtil.SinDegrees(Angle)
+                        plot.Meta.AxisLoc(2) += .Ref.LabWidth * GeometryUtil.CosDegrees(Angle) + .Ref.LabHeight / 2 * GeometryUtil.SinDegrees(Angle)
                     End If
-                    d.Meta.AxisLoc(2) += .Ref.Label.MarginAbove(.Ref.Label.LayType) + .Ref.Label.MarginBelow(.Ref.Label.LayType)
+                    plot.Meta.AxisLoc(2) += .Ref.Label.MarginAbove(.Ref.Label.LayType) + .Ref.Label.MarginBelow(.Ref.Label.LayType)
                 End If
             End With
 
@@ -141,7 +141,7 @@ XXX:
             End With
 
             ' FORMAT THE AXIS LABEL
-            AxisRangeCalculator.ReserveLabelSpace(TopLoc, .Meta.AxisLabelLoc(3), e, .Axis(3).Label)
+            AxisRangeCalculator.ReserveLabelSpace(TopLoc, .Meta.AxisLabelLoc(3), gr, .Axis(3).Label)
 
             ' Finish drawing the legend when it is located at the top
 
@@ -158,8 +158,8 @@ XXX:
                 TopLoc += .Legend.Height + .Legend.Margin(3)
             End If
 XX:
-            AxisRangeCalculator.ReserveLabelSpace(TopLoc, .Meta.Title1(3), e, .Labs.Title1(3))
-            AxisRangeCalculator.ReserveLabelSpace(TopLoc, .Meta.Title2(3), e, .Labs.Title2(3))
+            AxisRangeCalculator.ReserveLabelSpace(TopLoc, .Meta.Title1(3), gr, .Labs.Title1(3))
+            AxisRangeCalculator.ReserveLabelSpace(TopLoc, .Meta.Title2(3), gr, .Labs.Title2(3))
 
             ' SAVE THE TOP OF THE PLOT AND THE TOTAL HEIGHT
             .Meta.iPlot(3) = TopLoc
@@ -173,8 +173,8 @@ XX:
             .Meta.iPlot(0) = .Meta.AxisLoc(0)
 
             ' Finish drawing the titles sharing the left
-            AxisRangeCalculator.ReserveLabelSpace(.Meta.AxisLoc(0), .Meta.Title1(0), e, .Labs.Title1(0))
-            AxisRangeCalculator.ReserveLabelSpace(.Meta.AxisLoc(0), .Meta.Title2(0), e, .Labs.Title2(0))
+            AxisRangeCalculator.ReserveLabelSpace(.Meta.AxisLoc(0), .Meta.Title1(0), gr, .Labs.Title1(0))
+            AxisRangeCalculator.ReserveLabelSpace(.Meta.AxisLoc(0), .Meta.Title2(0), gr, .Labs.Title2(0))
 
             ' Finish drawing the legend when it is located at the left
 
@@ -198,7 +198,7 @@ YY:
 
                 ' ROTATED LABEL IS INDEPENDENT OF UNIT SIZE
                 If .Axis(0).Label.Rotation(LayType) = eRT.CCW270 Then
-                    AxisGeometry.LabelRotExtent(.Axis(0).Label, LeftLabWidth, LeftLabHeight, e)
+                    AxisGeometry.LabelRotExtent(.Axis(0).Label, LeftLabWidth, LeftLabHeight, gr)
 
                     ' SET LOCATION OF BOTTOM OF LABEL
                     .Meta.AxisLoc(0) += .Axis(0).Label.MarginAbove(LayType)
@@ -207,7 +207,7 @@ YY:
                     ' SPACE FOR MARGIN BELOW
                     .Meta.AxisLoc(0) += LeftLabWidth + .Axis(0).Label.MarginBelow(LayType)
                 Else
-                    AxisRangeCalculator.ReserveLabelSpace(.Meta.AxisLoc(0), .Meta.AxisLabelLoc(0), e, .Axis(0).Label)
+                    AxisRangeCalculator.ReserveLabelSpace(.Meta.AxisLoc(0), .Meta.AxisLabelLoc(0), gr, .Axis(0).Label)
                 End If
             End If
 
@@ -218,18 +218,18 @@ YY:
                     ' A label turned a full ±90 needs its height, not its width, as horizontal
                     ' room.
                     If .Ref.Label.Rotation(LayType) = 90 Then
-                        d.Meta.AxisLoc(0) += .Ref.LabHeight
+                        plot.Meta.AxisLoc(0) += .Ref.LabHeight
                     ElseIf .Ref.Label.Rotation(LayType) = -90 Then
-                        d.Meta.AxisLoc(0) += .Ref.LabHeight
+                        plot.Meta.AxisLoc(0) += .Ref.LabHeight
                     ElseIf .Ref.Label.Rotation(LayType) = eRT.Norm Then
-                        d.Meta.AxisLoc(0) += .Ref.LabWidth
+                        plot.Meta.AxisLoc(0) += .Ref.LabWidth
                     Else
                         Angle = Math.Abs(.Ref.Label.Rotation(LayType))
                         ' On the left, |rotation| is used directly. For rotation 45, width 40 and
                         ' height 10: 40 × 0.707 + 5 × 0.707 ≈ 31.8.
-                        d.Meta.AxisLoc(0) += .Ref.LabWidth * GeometryUtil.CosDegrees(Angle) + .Ref.LabHeight / 2 * GeometryUtil.SinDegrees(Angle)
+                        plot.Meta.AxisLoc(0) += .Ref.LabWidth * GeometryUtil.CosDegrees(Angle) + .Ref.LabHeight / 2 * GeometryUtil.SinDegrees(Angle)
                     End If
-                    d.Meta.AxisLoc(0) += .Ref.Label.MarginAbove(LayType) + .Ref.Label.MarginBelow(LayType)
+                    plot.Meta.AxisLoc(0) += .Ref.Label.MarginAbove(LayType) + .Ref.Label.MarginBelow(LayType)
                 End If
             End With
 
@@ -297,14 +297,14 @@ YY:
 
                 ' ROTATED LABEL IS INDEPENDENT OF UNIT SIZE
                 If .Axis(1).Label.Rotation(LayType) = eRT.CCW270 Then
-                    AxisGeometry.LabelRotExtent(.Axis(1).Label, RightLabWidth, RightLabHeight, e)
+                    AxisGeometry.LabelRotExtent(.Axis(1).Label, RightLabWidth, RightLabHeight, gr)
 
                     ' SET LOCATION OF BOTTOM OF LABEL
                     RightLoc += .Axis(1).Label.MarginAbove(LayType)
                     .Meta.AxisLabelLoc(1) = RightLoc
                     RightLoc += RightLabWidth + .Axis(1).Label.MarginBelow(LayType)
                 Else
-                    AxisRangeCalculator.ReserveLabelSpace(RightLoc, .Meta.AxisLabelLoc(1), e, .Axis(1).Label)
+                    AxisRangeCalculator.ReserveLabelSpace(RightLoc, .Meta.AxisLabelLoc(1), gr, .Axis(1).Label)
                 End If
             End If
 
@@ -331,8 +331,8 @@ YY:
                 RightLoc += .Legend.Width + .Legend.Margin(1)
             End If
 ZZ:
-            AxisRangeCalculator.ReserveLabelSpace(RightLoc, .Meta.Title1(1), e, .Labs.Title1(1))
-            AxisRangeCalculator.ReserveLabelSpace(RightLoc, .Meta.Title2(1), e, .Labs.Title2(1))
+            AxisRangeCalculator.ReserveLabelSpace(RightLoc, .Meta.Title1(1), gr, .Labs.Title1(1))
+            AxisRangeCalculator.ReserveLabelSpace(RightLoc, .Meta.Title2(1), gr, .Labs.Title2(1))
 
             ' OTRL is absent from every outside list above, so it reserves no margin and is
             ' centred over the data area in both directions. When the legend is larger than the
@@ -509,7 +509,7 @@ ZZ:
             ' AxisLoc(3), each less half the rotated height. With AxisLoc(2) = 50, AxisLoc(3) =
             ' 350 and height 80, Mid gives 200 - 40 = 160.
             If .Axis(0).Label.Rotation(LayType) = eRT.CCW270 Then
-                AxisGeometry.LabelRotExtent(.Axis(0).Label, LeftCtrWidth, LeftCtrHeight, e)
+                AxisGeometry.LabelRotExtent(.Axis(0).Label, LeftCtrWidth, LeftCtrHeight, gr)
 
                 ' The unit size was computed during the DrawLabels routine.
                 ' So, we need to calculate a new location.
@@ -526,7 +526,7 @@ ZZ:
             ' CENTER LABEL ON THE RIGHT AXIS
             LayType = .Axis(0).Label.LayType
             If .Axis(1).Label.Rotation(LayType) = eRT.CCW270 Then
-                AxisGeometry.LabelRotExtent(.Axis(1).Label, RightCtrWidth, RightCtrHeight, e)
+                AxisGeometry.LabelRotExtent(.Axis(1).Label, RightCtrWidth, RightCtrHeight, gr)
 
                 ' Just like for the left label, except the unit size was computed
                 ' during the DrawLabels routine. So, we need to calculate a new location.

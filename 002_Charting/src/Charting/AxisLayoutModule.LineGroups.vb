@@ -3,19 +3,19 @@ Imports BRAVATRO.Enums
 Namespace Charting
 Partial Module AxisLayoutModule
 
-    Private Sub ComputeBoundaryPoints(ByRef d As QCPlotType, ByVal e As Double, ByRef g As System.Drawing.Graphics)
+    Private Sub ComputeBoundaryPoints(ByRef plot As QCPlotType, ByVal value As Double, ByRef gr As System.Drawing.Graphics)
 
 try
 
 Dim Y() As Double = New Double(2) {}, X() As Double = New Double(2) {}
 
 ' The minimum and maximum of axis 3 are mapped through the iX slope and intercept, then pushed
-' outward by iExtend(0) below and iExtend(1) above. Both X values come from e through the iY
+' outward by iExtend(0) below and iExtend(1) above. Both X values come from value through the iY
 ' mapping, so the two points share one X. Index 0 of each array is unused.
-Y(1) = (d.Axis(3).Ref.Minimum * d.Meta.Slope(d.Meta.iX)) + d.Meta.Intercept(d.Meta.iX) - d.Meta.iExtend(0)
-X(1) = (e * d.Meta.Slope(d.Meta.iY)) + d.Meta.Intercept(d.Meta.iY)
-Y(2) = (d.Axis(3).Ref.Maximum * d.Meta.Slope(d.Meta.iX)) + d.Meta.Intercept(d.Meta.iX) + d.Meta.iExtend(1)
-X(2) = (e * d.Meta.Slope(d.Meta.iY)) + d.Meta.Intercept(d.Meta.iY)
+Y(1) = (plot.Axis(3).Ref.Minimum * plot.Meta.Slope(plot.Meta.iX)) + plot.Meta.Intercept(plot.Meta.iX) - plot.Meta.iExtend(0)
+X(1) = (value * plot.Meta.Slope(plot.Meta.iY)) + plot.Meta.Intercept(plot.Meta.iY)
+Y(2) = (plot.Axis(3).Ref.Maximum * plot.Meta.Slope(plot.Meta.iX)) + plot.Meta.Intercept(plot.Meta.iX) + plot.Meta.iExtend(1)
+X(2) = (value * plot.Meta.Slope(plot.Meta.iY)) + plot.Meta.Intercept(plot.Meta.iY)
 
 catch ex as exception
 
@@ -23,30 +23,30 @@ catch ex as exception
 end try
 End Sub
 
-    Private Sub LabelLineValues(ByRef d As QCPlotType, ByRef e() As QCPlotLineDataType, ByRef g As System.Drawing.Graphics)
+    Private Sub LabelLineValues(ByRef plot As QCPlotType, ByRef lineData() As QCPlotLineDataType, ByRef gr As System.Drawing.Graphics)
 
 Dim textHeight As Single, textWidth As Single
 
 ' Auto mode forces at least one decimal. The format string is rebuilt only after NumDecimals is
 ' settled, so it uses the final count.
-If d.LineValLabs.Format.DecimalsAuto Then
-    LineRenderer.SetAutoDecimals(d.Axis(0).Ref.Minimum, d.Axis(0).Ref.Maximum, d.LineValLabs.Format)
-    If d.LineValLabs.Format.NumDecimals = 0 Then
-        d.LineValLabs.Format.NumDecimals = 1
+If plot.LineValLabs.Format.DecimalsAuto Then
+    LineRenderer.SetAutoDecimals(plot.Axis(0).Ref.Minimum, plot.Axis(0).Ref.Maximum, plot.LineValLabs.Format)
+    If plot.LineValLabs.Format.NumDecimals = 0 Then
+        plot.LineValLabs.Format.NumDecimals = 1
     End If
 Else
-    d.LineValLabs.Format.NumDecimals = d.LineValLabs.Format.NumCustomDecimals
+    plot.LineValLabs.Format.NumDecimals = plot.LineValLabs.Format.NumCustomDecimals
 End If
-d.LineValLabs.Format.BuildFormatStrings()
+plot.LineValLabs.Format.BuildFormatStrings()
 
 ' Reset before the loop so these end as the maximum over every label measured.
-d.LineValLabs.MaxTextWidth = 0
-d.LineValLabs.MaxTextHeight = 0
+plot.LineValLabs.MaxTextWidth = 0
+plot.LineValLabs.MaxTextHeight = 0
 
 
-For L As Integer = 1 To d.MaxDataIndex
+For L As Integer = 1 To plot.MaxDataIndex
             ' A line must be listed in ActiveLines and also flagged Active.
-            If d.ActiveLines.Contains(L) And d.PlotLines(L).PlotLine.Active Then
+            If plot.ActiveLines.Contains(L) And plot.PlotLines(L).PlotLine.Active Then
 
                 Select Case L
                     ' These kinds get no value labels.
@@ -57,13 +57,13 @@ For L As Integer = 1 To d.MaxDataIndex
                         ' Captions are attached only when RefType is 1; otherwise d0, d1 and d2
                         ' stay empty and the labels show bare values. d0 prefixes the Y value, d1
                         ' the lower bound and d2 the upper bound.
-                        If d.LineValLabs.RefType = 1 Then
+                        If plot.LineValLabs.RefType = 1 Then
                             Select Case L
                                 Case LineLabelKind.Mean
                                     d0 = StringTable2.GetText(536174)
                                     d1 = "" : d2 = ""
                                 Case LineLabelKind.LowerLimit
-                                    Select Case d.DataType
+                                    Select Case plot.DataType
                                         Case DataKind.Standard
                                                 d0 = "" : d1 = StringTable2.GetText(536185)
                                                 d2 = StringTable2.GetText(536194)
@@ -76,7 +76,7 @@ For L As Integer = 1 To d.MaxDataIndex
                                     End Select
 
                                 Case LineLabelKind.UpperLimit
-                                    Select Case d.DataType
+                                    Select Case plot.DataType
                                         Case DataKind.OneSided
                                              d0 = "" : d1 = StringTable2.GetText(536247)
                                              d2 = StringTable2.GetText(536260)
@@ -97,7 +97,7 @@ For L As Integer = 1 To d.MaxDataIndex
                                     d0 = "" : d1 = StringTable2.GetText(536364)
                                      d2 = StringTable2.GetText(536375)
                                 Case LineLabelKind.LimitCount
-                                    Select Case d.DataType
+                                    Select Case plot.DataType
                                         Case DataKind.OneSided
                                             d0 = "" : d1 = StringTable2.GetText(536386)
                                              d2 = StringTable2.GetText(536399)
@@ -108,9 +108,9 @@ For L As Integer = 1 To d.MaxDataIndex
                             End Select
                         End If
 
-                               For N As Integer = 1 To e(L).NumGroups
+                               For N As Integer = 1 To lineData(L).NumGroups
 
-                        With e(L).Groups(N)
+                        With lineData(L).Groups(N)
                             ' Only the last point of each group is labelled, and groups with zero
                             ' points are skipped.
                             If .NumDataPoints Then
@@ -121,10 +121,10 @@ For L As Integer = 1 To d.MaxDataIndex
                                 ' value leaves the earlier flag unchanged. The range test includes
                                 ' both ends.
                                 If .LabelY.Value <> -1.7E+308 Then
-                                    If .LabelY.Value >= d.Axis(0).Ref.Minimum And .LabelY.Value <= d.Axis(0).Ref.Maximum Then .LabelY.IsInRange = True
+                                    If .LabelY.Value >= plot.Axis(0).Ref.Minimum And .LabelY.Value <= plot.Axis(0).Ref.Maximum Then .LabelY.IsInRange = True
                                 End If
 
-                                .LabelY.Text = FormatHelpers.FormatByStructure(.LabelY.Value, d.LineValLabs.Format)
+                                .LabelY.Text = FormatHelpers.FormatByStructure(.LabelY.Value, plot.LineValLabs.Format)
 
                                 ' The prefix is added only to non-empty text, so a value that
                                 ' formats to nothing gets no bare caption.
@@ -134,57 +134,57 @@ For L As Integer = 1 To d.MaxDataIndex
 
                                 ' RefVals(0).RefValTxt serves as a scratch text object for
                                 ' measuring. Its Text is overwritten three times per group.
-                                d.LineValLabs.RefVals(0).RefValTxt.Text = .LabelY.Text
+                                plot.LineValLabs.RefVals(0).RefValTxt.Text = .LabelY.Text
 
 
-                                TextMeasurer.MeasureText(d.LineValLabs.RefVals(0).RefValTxt, textWidth, textHeight, g)
+                                TextMeasurer.MeasureText(plot.LineValLabs.RefVals(0).RefValTxt, textWidth, textHeight, gr)
                                 .LabelY.Height = textHeight
                                 .LabelY.Width = textWidth
 
-                                If textWidth > d.LineValLabs.MaxTextWidth Then d.LineValLabs.MaxTextWidth = textWidth
-                                If textHeight > d.LineValLabs.MaxTextHeight Then d.LineValLabs.MaxTextHeight = textHeight
+                                If textWidth > plot.LineValLabs.MaxTextWidth Then plot.LineValLabs.MaxTextWidth = textWidth
+                                If textHeight > plot.LineValLabs.MaxTextHeight Then plot.LineValLabs.MaxTextHeight = textHeight
 
                                 .LabelLower.Value = .XYData(.NumDataPoints).Lower
 
                                 If .LabelLower.Value <> -1.7E+308 Then
-                                    If .LabelLower.Value >= d.Axis(0).Ref.Minimum And .LabelLower.Value <= d.Axis(0).Ref.Maximum Then .LabelLower.IsInRange = True
+                                    If .LabelLower.Value >= plot.Axis(0).Ref.Minimum And .LabelLower.Value <= plot.Axis(0).Ref.Maximum Then .LabelLower.IsInRange = True
                                 End If
 
-                                .LabelLower.Text = FormatHelpers.FormatByStructure(.LabelLower.Value, d.LineValLabs.Format)
+                                .LabelLower.Text = FormatHelpers.FormatByStructure(.LabelLower.Value, plot.LineValLabs.Format)
 
                                 If .LabelLower.Text <> "" Then
                                     .LabelLower.Text = d1 + .LabelLower.Text
                                 End If
 
-                                d.LineValLabs.RefVals(0).RefValTxt.Text = .LabelLower.Text
+                                plot.LineValLabs.RefVals(0).RefValTxt.Text = .LabelLower.Text
 
-                                TextMeasurer.MeasureText(d.LineValLabs.RefVals(0).RefValTxt, textWidth, textHeight, g)
+                                TextMeasurer.MeasureText(plot.LineValLabs.RefVals(0).RefValTxt, textWidth, textHeight, gr)
                                 .LabelLower.Height = textHeight
                                 .LabelLower.Width = textWidth
 
-                                If textWidth > d.LineValLabs.MaxTextWidth Then d.LineValLabs.MaxTextWidth = textWidth
-                                If textHeight > d.LineValLabs.MaxTextHeight Then d.LineValLabs.MaxTextHeight = textHeight
+                                If textWidth > plot.LineValLabs.MaxTextWidth Then plot.LineValLabs.MaxTextWidth = textWidth
+                                If textHeight > plot.LineValLabs.MaxTextHeight Then plot.LineValLabs.MaxTextHeight = textHeight
 
                                 .LabelUpper.Value = .XYData(.NumDataPoints).Upper
 
                                 If .LabelUpper.Value <> -1.7E+308 Then
-                                    If .LabelUpper.Value >= d.Axis(0).Ref.Minimum And .LabelUpper.Value <= d.Axis(0).Ref.Maximum Then .LabelUpper.IsInRange = True
+                                    If .LabelUpper.Value >= plot.Axis(0).Ref.Minimum And .LabelUpper.Value <= plot.Axis(0).Ref.Maximum Then .LabelUpper.IsInRange = True
                                 End If
 
-                                .LabelUpper.Text = FormatHelpers.FormatByStructure(.LabelUpper.Value, d.LineValLabs.Format)
+                                .LabelUpper.Text = FormatHelpers.FormatByStructure(.LabelUpper.Value, plot.LineValLabs.Format)
 
                                 If .LabelUpper.Text <> "" Then
                                     .LabelUpper.Text = d2 + .LabelUpper.Text
                                 End If
 
-                                d.LineValLabs.RefVals(0).RefValTxt.Text = .LabelUpper.Text
+                                plot.LineValLabs.RefVals(0).RefValTxt.Text = .LabelUpper.Text
 
-                                TextMeasurer.MeasureText(d.LineValLabs.RefVals(0).RefValTxt, textWidth, textHeight, g)
+                                TextMeasurer.MeasureText(plot.LineValLabs.RefVals(0).RefValTxt, textWidth, textHeight, gr)
                                 .LabelUpper.Height = textHeight
                                 .LabelUpper.Width = textWidth
 
-                                If textWidth > d.LineValLabs.MaxTextWidth Then d.LineValLabs.MaxTextWidth = textWidth
-                                If textHeight > d.LineValLabs.MaxTextHeight Then d.LineValLabs.MaxTextHeight = textHeight
+                                If textWidth > plot.LineValLabs.MaxTextWidth Then plot.LineValLabs.MaxTextWidth = textWidth
+                                If textHeight > plot.LineValLabs.MaxTextHeight Then plot.LineValLabs.MaxTextHeight = textHeight
 
                             End If
                         End With
@@ -195,44 +195,44 @@ For L As Integer = 1 To d.MaxDataIndex
 
 End Sub
 
-    Private Sub RescaleLineData(ByRef d As QCPlotType, ByRef e() As QCPlotLineDataType)
+    Private Sub RescaleLineData(ByRef plot As QCPlotType, ByRef lineData() As QCPlotLineDataType)
         Dim g As Double, i As Double, j As Double, m As Double
         Dim n As Double, o As Double
 
         ' -1.7E+308 marks a missing bound. In that case the axis minimum is the target and
         ' DataMinNice is the source.
-        If d.DataBounds.XMin <> -1.7E+308 Then
-            m = MathHelper.ScaleValue(d.DataBounds.XMin, d.Axis(3).Ref.Minimum)
-            i = d.DataBounds.XMin
+        If plot.DataBounds.XMin <> -1.7E+308 Then
+            m = MathHelper.ScaleValue(plot.DataBounds.XMin, plot.Axis(3).Ref.Minimum)
+            i = plot.DataBounds.XMin
         Else
-            m = d.Axis(3).Ref.Minimum
-            i = d.Axis(3).Ref.DataMinNice
+            m = plot.Axis(3).Ref.Minimum
+            i = plot.Axis(3).Ref.DataMinNice
         End If
 
-        If d.DataBounds.XMax <> -1.7E+308 Then
-            j = MathHelper.ScaleValueUp(d.DataBounds.XMax, d.Axis(3).Ref.Maximum)
-            g = d.DataBounds.XMax
+        If plot.DataBounds.XMax <> -1.7E+308 Then
+            j = MathHelper.ScaleValueUp(plot.DataBounds.XMax, plot.Axis(3).Ref.Maximum)
+            g = plot.DataBounds.XMax
         Else
-            j = d.Axis(3).Ref.Maximum
-            g = d.Axis(3).Ref.DataMaxNice
+            j = plot.Axis(3).Ref.Maximum
+            g = plot.Axis(3).Ref.DataMaxNice
         End If
 
         Dim q As Double
         Dim r As Double
-        If d.DataBounds.YMin <> -1.7E+308 Then
-            q = MathHelper.ScaleValue(d.DataBounds.YMin, d.Axis(0).Ref.Minimum)
-            o = d.DataBounds.YMin
+        If plot.DataBounds.YMin <> -1.7E+308 Then
+            q = MathHelper.ScaleValue(plot.DataBounds.YMin, plot.Axis(0).Ref.Minimum)
+            o = plot.DataBounds.YMin
         Else
-            q = d.Axis(0).Ref.Minimum
-            o = d.Axis(0).Ref.DataMinNice
+            q = plot.Axis(0).Ref.Minimum
+            o = plot.Axis(0).Ref.DataMinNice
         End If
 
-        If d.DataBounds.YMax <> -1.7E+308 Then
-            r = MathHelper.ScaleValueUp(d.DataBounds.YMax, d.Axis(0).Ref.Maximum)
-            n = d.DataBounds.YMax
+        If plot.DataBounds.YMax <> -1.7E+308 Then
+            r = MathHelper.ScaleValueUp(plot.DataBounds.YMax, plot.Axis(0).Ref.Maximum)
+            n = plot.DataBounds.YMax
         Else
-            r = d.Axis(0).Ref.Maximum
-            n = d.Axis(0).Ref.DataMaxNice
+            r = plot.Axis(0).Ref.Maximum
+            n = plot.Axis(0).Ref.DataMaxNice
         End If
 
         ' Linear map from the data range [i, g] onto [m, j]. For example, i=2, g=12, m=0, j=20
@@ -243,10 +243,10 @@ End Sub
         ' Returns when both scale factors are 1 even if the offsets differ (m <> i or q <> o), so
         ' a range that is only shifted is left as it is.
         If s = 1 And t = 1 Then Return
-        For L = 0 To d.MaxDataIndex
-            If d.ActiveLines.Contains(L) Then
-                For P = 1 To d.PD.NumGroups
-                    With e(L).Groups(P)
+        For L = 0 To plot.MaxDataIndex
+            If plot.ActiveLines.Contains(L) Then
+                For P = 1 To plot.PD.NumGroups
+                    With lineData(L).Groups(P)
                         For K = 1 To .NumDataPoints
                             ' Missing values stay at the -1.7E+308 sentinel, so the drawing
                             ' routines can still skip them.
@@ -261,64 +261,64 @@ End Sub
         Next
     End Sub
 
-    Private Sub MeasureRefLabels(ByRef d As ChartStructures.AxisParmsType, ByRef e As QCPlotLineDataType, ByRef g As System.Drawing.Graphics, Optional ByRef i As Integer = 0)
+    Private Sub MeasureRefLabels(ByRef axis As ChartStructures.AxisParmsType, ByRef lineData As QCPlotLineDataType, ByRef gr As System.Drawing.Graphics, Optional ByRef labelIndex As Integer = 0)
         Dim j As Integer
 
-        ' With i=1 the valid tick range grows to NumDataPoints+1, and tick v is labelled from
+        ' With labelIndex=1 the valid tick range grows to NumDataPoints+1, and tick v is labelled from
         ' point v-1, shifting labels by one position.
-        If i = 0 Then
-            j = e.Groups(1).NumDataPoints
+        If labelIndex = 0 Then
+            j = lineData.Groups(1).NumDataPoints
         Else
-            j = e.Groups(1).NumDataPoints + 1
+            j = lineData.Groups(1).NumDataPoints + 1
         End If
 
         ' Reset here so the loop leaves the widest and tallest label. Only the row labels of group
         ' 1 are consulted.
-        d.Ref.LabWidth = 0
-        d.Ref.LabHeight = 0
+        axis.Ref.LabWidth = 0
+        axis.Ref.LabHeight = 0
 
         Dim v As Integer
         Dim r As Single
         Dim s As Single
-        For V1 As Integer = 1 To d.Ref.MajorCount
+        For V1 As Integer = 1 To axis.Ref.MajorCount
 
             ' CInt rounds to nearest with halves to even, so tick 2.5 maps to point 2 and 3.5 to
             ' point 4.
-            v = CInt(d.Ref.RefValue(V1))
+            v = CInt(axis.Ref.RefValue(V1))
 
             ' Ticks outside 1..j get no new label, and their RefLab keeps its previous text.
             If v >= 1 And v <= j Then
-                If i = 1 Then
-                    d.Ref.RefLab(V1) = FormatHelpers.FormatByStructure(e.Groups(1).XYData(v - 1).RowLabel, d.Ref.Format)
+                If labelIndex = 1 Then
+                    axis.Ref.RefLab(V1) = FormatHelpers.FormatByStructure(lineData.Groups(1).XYData(v - 1).RowLabel, axis.Ref.Format)
                 Else
-                    d.Ref.RefLab(V1) = FormatHelpers.FormatByStructure(e.Groups(1).XYData(v).RowLabel, d.Ref.Format)
+                    axis.Ref.RefLab(V1) = FormatHelpers.FormatByStructure(lineData.Groups(1).XYData(v).RowLabel, axis.Ref.Format)
                 End If
 
-                d.Ref.Label.Text = d.Ref.RefLab(V1)
-                TextMeasurer.MeasureText(d.Ref.Label, s, r, g)
-                If d.Ref.LabWidth < s Then d.Ref.LabWidth = s
-                If d.Ref.LabHeight < r Then d.Ref.LabHeight = r
+                axis.Ref.Label.Text = axis.Ref.RefLab(V1)
+                TextMeasurer.MeasureText(axis.Ref.Label, s, r, gr)
+                If axis.Ref.LabWidth < s Then axis.Ref.LabWidth = s
+                If axis.Ref.LabHeight < r Then axis.Ref.LabHeight = r
             End If
         Next
 
     End Sub
 
-    Private Sub DrawLineGroups(ByRef d As QCPlotLineDataType, ByRef e As ChartStructures.LinePlotLineType, ByRef g As ChartStructures.MetaType, ByRef i As System.Drawing.Graphics)
+    Private Sub DrawLineGroups(ByRef lineData As QCPlotLineDataType, ByRef plotLine As ChartStructures.LinePlotLineType, ByRef meta As ChartStructures.MetaType, ByRef gr As System.Drawing.Graphics)
         Dim m() As Double, n() As Double
         Try
 
-            For j = 1 To d.NumGroups
+            For j = 1 To lineData.NumGroups
 
                 ' The arrays are filled from index 1, hence NumDataPoints+1 slots. Index 0 is left
                 ' unused.
-                ReDim m(d.Groups(j).NumDataPoints)
-                ReDim n(d.Groups(j).NumDataPoints)
+                ReDim m(lineData.Groups(j).NumDataPoints)
+                ReDim n(lineData.Groups(j).NumDataPoints)
                 Dim o As Integer = 0
 
                 ' Points missing X or Y are dropped and the rest are compacted, so missing points
                 ' leave no holes in the arrays passed to the renderer.
-                For K = 1 To d.Groups(j).NumDataPoints
-                    With d.Groups(j).XYData(K)
+                For K = 1 To lineData.Groups(j).NumDataPoints
+                    With lineData.Groups(j).XYData(K)
                         If .X <> -1.7E+308 And .Y <> -1.7E+308 Then
 
                             o = o + 1
@@ -337,9 +337,9 @@ End Sub
                     ReDim Preserve m(o)
                     ReDim Preserve n(o)
 
-                    Dim s As ChartStructures.LineStructure = LineRenderer.GetLineFormat(j, e.PlotLine.Line)
+                    Dim s As ChartStructures.LineStructure = LineRenderer.GetLineFormat(j, plotLine.PlotLine.Line)
 
-                    LineRenderer.DrawCurveWithArrows(1, o, m, n, s, g, i)
+                    LineRenderer.DrawCurveWithArrows(1, o, m, n, s, meta, gr)
 
                 End If
 
@@ -354,20 +354,20 @@ End Sub
         End Try
     End Sub
 
-    Private Sub DrawBandLines(ByRef d As QCPlotLineDataType, ByRef e As ChartStructures.LinePlotLineType, ByRef g As ChartStructures.MetaType, ByRef i As System.Drawing.Graphics, Optional ByVal j As Boolean = true)
+    Private Sub DrawBandLines(ByRef lineData As QCPlotLineDataType, ByRef plotLine As ChartStructures.LinePlotLineType, ByRef meta As ChartStructures.MetaType, ByRef gr As System.Drawing.Graphics, Optional ByVal showBand As Boolean = true)
         Dim s() As Double, n() As Double, y() As Double, o() As Double
         Try
 
-            For m = 1 To d.NumGroups
+            For m = 1 To lineData.NumGroups
 
-                ReDim s(d.Groups(m).NumDataPoints)
-                ReDim n(d.Groups(m).NumDataPoints)
-                ReDim y(d.Groups(m).NumDataPoints)
-                ReDim o(d.Groups(m).NumDataPoints)
+                ReDim s(lineData.Groups(m).NumDataPoints)
+                ReDim n(lineData.Groups(m).NumDataPoints)
+                ReDim y(lineData.Groups(m).NumDataPoints)
+                ReDim o(lineData.Groups(m).NumDataPoints)
                 Dim k As Integer = 0, r As Integer = 0
 
-                For L = 1 To d.Groups(m).NumDataPoints
-                    With d.Groups(m).XYData(L)
+                For L = 1 To lineData.Groups(m).NumDataPoints
+                    With lineData.Groups(m).XYData(L)
                         If .X <> -1.7E+308 Then
 
                             If .Upper <> -1.7E+308 Then
@@ -396,12 +396,12 @@ End Sub
                     ' length because a point is kept only when its own bound is present.
                     ReDim Preserve s(k), y(k), n(r), o(r)
 
-                    Dim t As ChartStructures.LineStructure = LineRenderer.GetLineFormat(m, e.PlotLine.Line)
+                    Dim t As ChartStructures.LineStructure = LineRenderer.GetLineFormat(m, plotLine.PlotLine.Line)
 
-                    LineRenderer.DrawCurveWithArrows(1, k, s, y, t, g, i)
-                    ' With j False only the upper bound is drawn. Both bounds use the same
+                    LineRenderer.DrawCurveWithArrows(1, k, s, y, t, meta, gr)
+                    ' With showBand False only the upper bound is drawn. Both bounds use the same
                     ' per-group line format.
-                    If j Then LineRenderer.DrawCurveWithArrows(1, r, n, o, t, g, i)
+                    If showBand Then LineRenderer.DrawCurveWithArrows(1, r, n, o, t, meta, gr)
                 End If
 
             Next
@@ -414,17 +414,17 @@ End Sub
         End Try
     End Sub
 
-    Private Sub DrawFillGroups(ByRef d As QCPlotLineDataType, ByRef e As ChartStructures.LinePlotLineType, ByRef g As ChartStructures.MetaType, ByRef i As System.Drawing.Graphics)
+    Private Sub DrawFillGroups(ByRef lineData As QCPlotLineDataType, ByRef plotLine As ChartStructures.LinePlotLineType, ByRef meta As ChartStructures.MetaType, ByRef gr As System.Drawing.Graphics)
         Dim m() As Double, n() As Double
         Try
-            For j = 1 To d.NumGroups
+            For j = 1 To lineData.NumGroups
 
-                ReDim m(d.Groups(j).NumDataPoints)
-                ReDim n(d.Groups(j).NumDataPoints)
+                ReDim m(lineData.Groups(j).NumDataPoints)
+                ReDim n(lineData.Groups(j).NumDataPoints)
                 Dim r As Integer = 0
 
-                For L = 1 To d.Groups(j).NumDataPoints
-                    With d.Groups(j).XYData(L)
+                For L = 1 To lineData.Groups(j).NumDataPoints
+                    With lineData.Groups(j).XYData(L)
                         ' This uses the same compaction as the line groups. The polygon is then
                         ' clipped to the axis along FillDirection.
                         If .X <> -1.7E+308 And .Y <> -1.7E+308 Then
@@ -441,9 +441,9 @@ End Sub
                     ReDim Preserve m(r)
                     ReDim Preserve n(r)
 
-                    Dim s As ChartStructures.FillFormatStructure = LineRenderer.ResolveFormat(j, e.PlotLineShade)
+                    Dim s As ChartStructures.FillFormatStructure = LineRenderer.ResolveFormat(j, plotLine.PlotLineShade)
 
-                    LineRenderer.ClipPolygonToAxis(e.PlotLineShade.FillDirection, r, m, n, s, g, i)
+                    LineRenderer.ClipPolygonToAxis(plotLine.PlotLineShade.FillDirection, r, m, n, s, meta, gr)
 
                 End If
 
