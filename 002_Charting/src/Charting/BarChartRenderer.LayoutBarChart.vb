@@ -11,7 +11,7 @@ Partial Module BarChartRenderer
     ''' left and right labels, and the axis crossings. Each side is built outward from the plot. The
     ''' results are written back into d.Meta, d.Legend and the axis labels.
     ''' </summary>
-    Friend Sub LayoutBarChart(ByRef d As BarChartStructure, ByRef e As System.Drawing.Graphics)
+    Friend Sub LayoutBarChart(ByRef chart As BarChartStructure, ByRef g As System.Drawing.Graphics)
         ' ************************************************************
         '
         ' This determines the space around the plot area for the
@@ -53,26 +53,26 @@ Partial Module BarChartRenderer
         '
         ' Record whether the axis lines are active.
         '
-        d.Meta.iAxisActive(L) = d.Axis(L).Line.Active
-        d.Meta.iAxisActive(W) = d.Axis(W).Line.Active
-        d.Meta.iAxisActive(sIndex) = d.Axis(sIndex).Line.Active
-        d.Meta.iAxisActive(j) = d.Axis(j).Line.Active
+        chart.Meta.iAxisActive(L) = chart.Axis(L).Line.Active
+        chart.Meta.iAxisActive(W) = chart.Axis(W).Line.Active
+        chart.Meta.iAxisActive(sIndex) = chart.Axis(sIndex).Line.Active
+        chart.Meta.iAxisActive(j) = chart.Axis(j).Line.Active
 
         '
         ' This starts the top side from the inside margin. Titles,
         ' labels, ticks and the line width are added to it below.
         '
-        d.Meta.iPlot(iY) = d.PD.Margin(iY)
+        chart.Meta.iPlot(iY) = chart.PD.Margin(iY)
         ' iPlot(iY) stays at the margin, while AxisLoc(iY) grows until it reaches the top of the
         ' data area.
-        d.Meta.AxisLoc(iY) = d.PD.Margin(iY)
+        chart.Meta.AxisLoc(iY) = chart.PD.Margin(iY)
 
         '
         ' The top titles are placed first, below the margin.
         '
-        Call AxisRangeCalculator.ReserveLabelSpace(d.Meta.AxisLoc(iY), d.Meta.Title1(iY), e, d.Labs.Title1(iY))
-        Call AxisRangeCalculator.ReserveLabelSpace(d.Meta.AxisLoc(iY), d.Meta.Title2(iY), e, d.Labs.Title2(iY))
-        With d
+        Call AxisRangeCalculator.ReserveLabelSpace(chart.Meta.AxisLoc(iY), chart.Meta.Title1(iY), g, chart.Labs.Title1(iY))
+        Call AxisRangeCalculator.ReserveLabelSpace(chart.Meta.AxisLoc(iY), chart.Meta.Title2(iY), g, chart.Labs.Title2(iY))
+        With chart
 
             '
             ' If the legend is displayed outside the plot area along the
@@ -92,7 +92,7 @@ Partial Module BarChartRenderer
             ' The label of the top axis.
             '
             Call AxisRangeCalculator.ReserveLabelSpace( _
-                .Meta.AxisLoc(iY), .Meta.AxisLabelLoc(iY), e, .Axis(L).Label)
+                .Meta.AxisLoc(iY), .Meta.AxisLabelLoc(iY), g, .Axis(L).Label)
 
             '
             ' Account for the reference labels of the top axis.
@@ -101,17 +101,17 @@ Partial Module BarChartRenderer
                 LayType = .Ref.Label.LayType
                 If .Ref.Active Then
                     If .Ref.Label.Rotation(LayType) = 0 Then
-                        d.Meta.AxisLoc(iY) += .Ref.LabHeight
+                        chart.Meta.AxisLoc(iY) += .Ref.LabHeight
                     Else
                         ' RotOffset is the angle from vertical. A rotation of 30 or -30 gives 60,
                         ' and 90 or -90 gives 0. The reserved height is LabWidth times CosDeg of
                         ' it plus half LabHeight times SinDeg of it, and only the absolute
                         ' rotation matters.
                         RotOffset = 90 - Abs(.Ref.Label.Rotation(LayType))
-                        d.Meta.AxisLoc(iY) += .Ref.LabWidth * GeometryUtil.CosDegrees(RotOffset) + _
+                        chart.Meta.AxisLoc(iY) += .Ref.LabWidth * GeometryUtil.CosDegrees(RotOffset) + _
                                 .Ref.LabHeight / 2 * GeometryUtil.SinDegrees(RotOffset)
                     End If
-                    d.Meta.AxisLoc(iY) += .Ref.Label.MarginAbove(LayType) + _
+                    chart.Meta.AxisLoc(iY) += .Ref.Label.MarginAbove(LayType) + _
                         .Ref.Label.MarginBelow(LayType)
                 End If
             End With
@@ -191,7 +191,7 @@ Partial Module BarChartRenderer
             End With
 
             ' Account for the bottom axis label, legend position and margin, if any
-            Call AxisRangeCalculator.ReserveLabelSpace(AxLoc, .Meta.AxisLabelLoc(iX), e, .Axis(W).Label)
+            Call AxisRangeCalculator.ReserveLabelSpace(AxLoc, .Meta.AxisLabelLoc(iX), g, .Axis(W).Label)
             If .Legend.ShowLegend <> 0 And .Legend.Inside = 0 Then
                 Select Case .Legend.Position
                 ' Positions 15 and 16 are reserved here and also on the left or right. Likewise 13
@@ -204,8 +204,8 @@ Partial Module BarChartRenderer
                 End Select
             End If
 
-            Call AxisRangeCalculator.ReserveLabelSpace(AxLoc, .Meta.Title1(iX), e, .Labs.Title1(iX))
-            Call AxisRangeCalculator.ReserveLabelSpace(AxLoc, .Meta.Title2(iX), e, .Labs.Title2(iX))
+            Call AxisRangeCalculator.ReserveLabelSpace(AxLoc, .Meta.Title1(iX), g, .Labs.Title1(iX))
+            Call AxisRangeCalculator.ReserveLabelSpace(AxLoc, .Meta.Title2(iX), g, .Labs.Title2(iX))
             ' iPlot holds the outer edge of the reserved content. For the top and left that is the
             ' margin; for the bottom and right it is the running total, and Bottom and RightEdge
             ' then add the outer margin.
@@ -216,9 +216,9 @@ Partial Module BarChartRenderer
             .Meta.AxisLoc(o) = .PD.Margin(o)
             .Meta.iPlot(o) = .Meta.AxisLoc(o)
             Call AxisRangeCalculator.ReserveLabelSpace( _
-                .Meta.AxisLoc(o), .Meta.Title1(o), e, .Labs.Title1(o))
+                .Meta.AxisLoc(o), .Meta.Title1(o), g, .Labs.Title1(o))
             Call AxisRangeCalculator.ReserveLabelSpace( _
-                .Meta.AxisLoc(o), .Meta.Title2(o), e, .Labs.Title2(o))
+                .Meta.AxisLoc(o), .Meta.Title2(o), g, .Labs.Title2(o))
 
             If .Legend.ShowLegend <> 0 And .Legend.Inside = 0 Then
                 Select Case .Legend.Position
@@ -236,34 +236,34 @@ Partial Module BarChartRenderer
                 ' MeasureRotatedLabel returns. Only this value is positioned vertically further
                 ' down.
                 If .Axis(sIndex).Label.Rotation(LayType) = 3 Then
-                    Call AxisGeometry.LabelRotExtent(.Axis(sIndex).Label, jLabLen, jLabWidth, e)
+                    Call AxisGeometry.LabelRotExtent(.Axis(sIndex).Label, jLabLen, jLabWidth, g)
                     .Meta.AxisLoc(o) += .Axis(sIndex).Label.MarginAbove(LayType)
                     .Meta.AxisLabelLoc(o) = .Meta.AxisLoc(o)
                     .Meta.AxisLoc(o) += jLabLen + .Axis(sIndex).Label.MarginBelow(LayType)
                 Else
-                    Call AxisRangeCalculator.ReserveLabelSpace(.Meta.AxisLoc(o), .Meta.AxisLabelLoc(o), e, .Axis(sIndex).Label)
+                    Call AxisRangeCalculator.ReserveLabelSpace(.Meta.AxisLoc(o), .Meta.AxisLabelLoc(o), g, .Axis(sIndex).Label)
                 End If
             End If
 
             ' Account for the Ref axis labels of the left axis.
             With .Axis(sIndex)
                 If .Ref.Active Then
-                    LayType = d.Axis(sIndex).Ref.Label.LayType
+                    LayType = chart.Axis(sIndex).Ref.Label.LayType
                     If .Ref.Label.Rotation(LayType) = 90 Then
-                        d.Meta.AxisLoc(o) += .Ref.LabHeight
+                        chart.Meta.AxisLoc(o) += .Ref.LabHeight
                     ElseIf .Ref.Label.Rotation(LayType) = -90 Then
-                        d.Meta.AxisLoc(o) += .Ref.LabHeight
+                        chart.Meta.AxisLoc(o) += .Ref.LabHeight
                     ElseIf .Ref.Label.Rotation(LayType) = 0 Then
-                        d.Meta.AxisLoc(o) += .Ref.LabWidth
+                        chart.Meta.AxisLoc(o) += .Ref.LabWidth
                     Else
                         ' On the left and right the width lies across the axis, so the absolute
                         ' rotation is used directly. Rotation 0 reserves the width, and plus or
                         ' minus 90 reserves the height.
                         RotOffset = Abs(.Ref.Label.Rotation(LayType))
-                        d.Meta.AxisLoc(o) += .Ref.LabWidth * GeometryUtil.CosDegrees(RotOffset) + _
+                        chart.Meta.AxisLoc(o) += .Ref.LabWidth * GeometryUtil.CosDegrees(RotOffset) + _
                                 .Ref.LabHeight / 2 * GeometryUtil.SinDegrees(RotOffset)
                     End If
-                    d.Meta.AxisLoc(o) += .Ref.Label.MarginAbove(LayType) + _
+                    chart.Meta.AxisLoc(o) += .Ref.Label.MarginAbove(LayType) + _
                         .Ref.Label.MarginBelow(LayType)
                 End If
             End With
@@ -324,12 +324,12 @@ Partial Module BarChartRenderer
                 LayType = .Axis(j).Label.LayType
                 If .Axis(j).Label.Rotation(LayType) = 3 Then
                     Call AxisGeometry.LabelRotExtent(.Axis(j).Label, iLabLen, _
-                        OPLabWidth, e)
+                        OPLabWidth, g)
                     RtLoc += .Axis(j).Label.MarginAbove(LayType)
                     .Meta.AxisLabelLoc(c) = RtLoc
                     RtLoc += iLabLen + .Axis(j).Label.MarginBelow(LayType)
                 Else
-                    Call AxisRangeCalculator.ReserveLabelSpace(RtLoc, .Meta.AxisLabelLoc(c), e, .Axis(j).Label)
+                    Call AxisRangeCalculator.ReserveLabelSpace(RtLoc, .Meta.AxisLabelLoc(c), g, .Axis(j).Label)
                 End If
             End If
 
@@ -342,8 +342,8 @@ Partial Module BarChartRenderer
                     RtLoc += (.Legend.Width + .Legend.Margin(c))
                 End Select
             End If
-            Call AxisRangeCalculator.ReserveLabelSpace(RtLoc, .Meta.Title1(c), e, .Labs.Title1(c))
-            Call AxisRangeCalculator.ReserveLabelSpace(RtLoc, .Meta.Title2(c), e, .Labs.Title2(c))
+            Call AxisRangeCalculator.ReserveLabelSpace(RtLoc, .Meta.Title1(c), g, .Labs.Title1(c))
+            Call AxisRangeCalculator.ReserveLabelSpace(RtLoc, .Meta.Title2(c), g, .Labs.Title2(c))
             ' Position 12 is in none of the reserve lists above, so it takes no space from any
             ' side.
             If .Legend.ShowLegend <> 0 And .Legend.Position = 12 Then
@@ -496,7 +496,7 @@ Partial Module BarChartRenderer
             LayType = .Axis(sIndex).Label.LayType
             If .Axis(sIndex).Label.Rotation(LayType) = 3 Then
                 Call AxisGeometry.LabelRotExtent( _
-                    .Axis(sIndex).Label, OPLabHeight, OPLabLen, e)
+                    .Axis(sIndex).Label, OPLabHeight, OPLabLen, g)
                 ' The alignment places the label's centre on the top edge (0), the middle (1) or
                 ' the bottom edge (2). With top 50, bottom 350 and a length of 100, these give 0,
                 ' 150 and 300. It uses the second value MeasureRotatedLabel returns, while the
@@ -518,7 +518,7 @@ Partial Module BarChartRenderer
             LayType = .Axis(j).Label.LayType
             If .Axis(j).Label.Rotation(LayType) = 3 Then
                 Call AxisGeometry.LabelRotExtent( _
-                    .Axis(j).Label, LabLenO, LabHeightO, e)
+                    .Axis(j).Label, LabLenO, LabHeightO, g)
                 Select Case .Axis(j).Label.HortAlign(LayType)
                 Case 0
                     .Axis(j).Label.VertPosition(LayType) = _

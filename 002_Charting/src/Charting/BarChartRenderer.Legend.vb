@@ -99,7 +99,7 @@ Namespace Charting
         ''' d selects the pass: 1 measures entries, 2 records entry sizes and 3 draws. EntryId
         ''' restarts at 0 so each pass numbers the entries the same way.
         ''' </summary>
-        Friend Sub DrawLegendEntries(ByVal d As Integer, ByRef Chart As BarChartStructure, ByRef g As System.Drawing.Graphics)
+        Friend Sub DrawLegendEntries(ByVal pass As Integer, ByRef Chart As BarChartStructure, ByRef g As System.Drawing.Graphics)
 
             Dim i As Integer
 
@@ -112,21 +112,21 @@ Namespace Charting
                     Case 0 ' Groups
                         Select Case Chart.Formtype
                             Case BRAVATRO.Enums._FormType.BarChartFrm1
-                                DrawLegendGroupEntries(d, Chart.Formtype, Chart.BD.NumGrp1s, Chart.BarS.FillGroups, Chart.BarS.Border.Line, Chart.BarS.SymGroups, Chart.BD.Grp1Name, Chart.Legend, Chart.BarS.BarOrDot, g)
+                                DrawLegendGroupEntries(pass, Chart.Formtype, Chart.BD.NumGrp1s, Chart.BarS.FillGroups, Chart.BarS.Border.Line, Chart.BarS.SymGroups, Chart.BD.Grp1Name, Chart.Legend, Chart.BarS.BarOrDot, g)
                             Case BRAVATRO.Enums._FormType.BarChartFrm2
-                                DrawLegendGroupEntries(d, Chart.Formtype, Chart.BD.NumGrp2s, Chart.BarS.FillGroups, Chart.BarS.Border.Line, Chart.BarS.SymGroups, Chart.BD.Grp2Name, Chart.Legend, Chart.BarS.BarOrDot, g)
+                                DrawLegendGroupEntries(pass, Chart.Formtype, Chart.BD.NumGrp2s, Chart.BarS.FillGroups, Chart.BarS.Border.Line, Chart.BarS.SymGroups, Chart.BD.Grp2Name, Chart.Legend, Chart.BarS.BarOrDot, g)
                         End Select
                     Case 1 ' Lines
-                        LegendLayout.DrawVerticalLabels(d, Chart.NumLines, Chart.Legend, Chart.ExtraLines, Chart.Line, g)
+                        LegendLayout.DrawVerticalLabels(pass, Chart.NumLines, Chart.Legend, Chart.ExtraLines, Chart.Line, g)
                     Case 2 ' Extra symbols
-                        LegendLayout.DrawExtraSymbolEntries(d, Chart.Legend, Chart.ExtraSymbols, g)
+                        LegendLayout.DrawExtraSymbolEntries(pass, Chart.Legend, Chart.ExtraSymbols, g)
                 End Select
             Next i
 
         End Sub
 
 
-        Friend Sub DrawLegendGroupEntries(ByVal d As Integer, ByVal CurForm As BRAVATRO.Enums._FormType, ByVal NumGrpS As Integer, ByVal BFG As ChartStructures.FillGroupsStructure, ByVal BarLineGroups As ChartStructures.LineGroupsStructure, ByVal SymGroups As ChartStructures.SymbolGroupsStructure, ByVal X1() As String, ByRef Legend As ChartStructures.LegendType, ByVal IsBar As BRAVATRO.Enums._BarOrDot, ByRef g As System.Drawing.Graphics)
+        Friend Sub DrawLegendGroupEntries(ByVal pass As Integer, ByVal CurForm As BRAVATRO.Enums._FormType, ByVal NumGrpS As Integer, ByVal BFG As ChartStructures.FillGroupsStructure, ByVal BarLineGroups As ChartStructures.LineGroupsStructure, ByVal SymGroups As ChartStructures.SymbolGroupsStructure, ByVal X1() As String, ByRef Legend As ChartStructures.LegendType, ByVal IsBar As BRAVATRO.Enums._BarOrDot, ByRef g As System.Drawing.Graphics)
             Dim sym As ChartStructures.SymbolStructure
             Dim temp, tempTitle As ChartStructures.TextLineStructure
             Dim tFill As ChartStructures.FillStructure
@@ -177,7 +177,7 @@ Namespace Charting
                             Else
                                 sym = LineRenderer.GetSymbolWithFill(count, SymGroups, BFG)
                             End If
-                            If d = 1 Then LegendLayout.StartNewColumn(j1, Legend.GLab(count).NewColumn, Legend)
+                            If pass = 1 Then LegendLayout.StartNewColumn(j1, Legend.GLab(count).NewColumn, Legend)
 
                             If (.CustomTitle = 1) Then
                                 tempTitle = DirectCast(.Title.Clone, ChartStructures.TextLineStructure)
@@ -236,7 +236,7 @@ Namespace Charting
                             ' pass the show test each time.
                             Legend.EntryId = Legend.EntryId + 1
 
-                            Select Case d
+                            Select Case pass
 
                                 Case 1
                                     Legend.NumEntries = Legend.NumEntries + 1
@@ -372,7 +372,7 @@ Namespace Charting
                             ' equal. Type 1 always uses each entry's own height.
                             Select Case (Legend.VertSpacingType)
                                 Case 0 ' Fit to symbols
-                                    Select Case d
+                                    Select Case pass
                                         Case 1
                                             ModBoxHeight = MathHelper.ScaleValue(TextHeight, sym.Radius * 2.8)
                                         Case 2, 3
@@ -394,7 +394,7 @@ Namespace Charting
                             If (q < Legend.EntryId) Then
                                 ReDim Preserve Legend.Entry(Legend.EntryId + 10)
                             End If
-                            Select Case d
+                            Select Case pass
                                 Case 1
 
                                     If (Legend.GLab(count).ShowVertSpace <> 0) Then
@@ -496,7 +496,7 @@ Namespace Charting
 
                             Select Case Legend.VertSpacingType
                                 Case 0
-                                    Select Case d
+                                    Select Case pass
                                         Case 1
                                             Legend.VertPosition = CInt(Legend.VertPosition + ModBoxHeight)
                                         Case 2, 3
@@ -514,7 +514,7 @@ Namespace Charting
                                 Legend.VertPosition = Legend.VertPosition + Legend.GLab(count).VerticalSpace
                             End If
 
-                            Select Case d
+                            Select Case pass
                                 Case 3
 
                                 ' Pass 3 does not change MaxBoxHeight, so the row height stays the

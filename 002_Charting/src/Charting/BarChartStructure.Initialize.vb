@@ -12,11 +12,11 @@ Partial Module BarChartRenderer
         ''' leaves those three fields as they were, and every later branch then tests whatever
         ''' NumFactors already holds.
         ''' </summary>
-        Friend Sub Initialize(ByVal d As _FormType)
+        Friend Sub Initialize(ByVal formKind As _FormType)
             Dim i As Integer
 
-            Formtype = d
-            Select Case d
+            Formtype = formKind
+            Select Case formKind
                 Case _FormType.BarChartFrm1
                     NumFactors = 1
                     Legend.ShowGroups = _YesNo.Yes
