@@ -12,13 +12,13 @@ Partial Module BoxPlotModule
         Implements ICloneable
 
         ''' <summary>
-        ''' Sets every default for one chart form. d is used both as the form type and as a raw id
-        ''' for orientation, and e chooses raw or summary captions.
+        ''' Sets every default for one chart form. formId is used both as the form type and as a raw id
+        ''' for orientation, and inputType chooses raw or summary captions.
         ''' </summary>
-        Friend Sub InitializeForm(ByVal d As Integer, ByVal e As _ProcDataInputType)
-            Dim ID As Integer = d
-            ProcDataInputType = e
-            Formtype = CType(d, _FormType)
+        Friend Sub InitializeForm(ByVal formId As Integer, ByVal inputType As _ProcDataInputType)
+            Dim ID As Integer = formId
+            ProcDataInputType = inputType
+            Formtype = CType(formId, _FormType)
             ' PlotType and NumFactors are set by this call, so it must run before anything below
             ' reads them.
             SetPlotTypeAndFactors()
@@ -145,7 +145,7 @@ Partial Module BoxPlotModule
             ReDim ExtraLines(1000)
             ReDim ExtraLineAddEnds(1000)
 
-            ' The raw id d, not Formtype, decides orientation: ids 45, 46, 54 and 55 get
+            ' The raw id formId, not Formtype, decides orientation: ids 45, 46, 54 and 55 get
             ' orientation 1 and every other id gets 0.
             Select Case ID
                 Case 45, 46, 54, 55
@@ -391,17 +391,17 @@ Partial Module BoxPlotModule
             ' With two factors the three captions repeat for the second set, and the last entries
             ' get the fixed text. Raw input and summary input get different captions.
             If NumFactors = 1 Then
-                Legend.TLab(1).TxT.Text = If(e <> _ProcDataInputType.Summary, StringTable2.GetText(532445), StringTable2.GetText(117572))
-                Legend.TLab(2).TxT.Text = If(e <> _ProcDataInputType.Summary, StringTable2.GetText(107024), StringTable2.GetText(82077))
-                Legend.TLab(3).TxT.Text = If(e <> _ProcDataInputType.Summary, StringTable2.GetText(532468), StringTable2.GetText(117597))
+                Legend.TLab(1).TxT.Text = If(inputType <> _ProcDataInputType.Summary, StringTable2.GetText(532445), StringTable2.GetText(117572))
+                Legend.TLab(2).TxT.Text = If(inputType <> _ProcDataInputType.Summary, StringTable2.GetText(107024), StringTable2.GetText(82077))
+                Legend.TLab(3).TxT.Text = If(inputType <> _ProcDataInputType.Summary, StringTable2.GetText(532468), StringTable2.GetText(117597))
                 Legend.TLab(4).TxT.Text = StringTable2.GetText(106846)
             Else
-                Legend.TLab(1).TxT.Text = If(e <> _ProcDataInputType.Summary, StringTable2.GetText(532445), StringTable2.GetText(117572))
-                Legend.TLab(2).TxT.Text = If(e <> _ProcDataInputType.Summary, StringTable2.GetText(107024), StringTable2.GetText(82077))
-                Legend.TLab(3).TxT.Text = If(e <> _ProcDataInputType.Summary, StringTable2.GetText(532468), StringTable2.GetText(117597))
-                Legend.TLab(4).TxT.Text = If(e <> _ProcDataInputType.Summary, StringTable2.GetText(532445), StringTable2.GetText(117572))
-                Legend.TLab(5).TxT.Text = If(e <> _ProcDataInputType.Summary, StringTable2.GetText(107024), StringTable2.GetText(82077))
-                Legend.TLab(6).TxT.Text = If(e <> _ProcDataInputType.Summary, StringTable2.GetText(532468), StringTable2.GetText(117597))
+                Legend.TLab(1).TxT.Text = If(inputType <> _ProcDataInputType.Summary, StringTable2.GetText(532445), StringTable2.GetText(117572))
+                Legend.TLab(2).TxT.Text = If(inputType <> _ProcDataInputType.Summary, StringTable2.GetText(107024), StringTable2.GetText(82077))
+                Legend.TLab(3).TxT.Text = If(inputType <> _ProcDataInputType.Summary, StringTable2.GetText(532468), StringTable2.GetText(117597))
+                Legend.TLab(4).TxT.Text = If(inputType <> _ProcDataInputType.Summary, StringTable2.GetText(532445), StringTable2.GetText(117572))
+                Legend.TLab(5).TxT.Text = If(inputType <> _ProcDataInputType.Summary, StringTable2.GetText(107024), StringTable2.GetText(82077))
+                Legend.TLab(6).TxT.Text = If(inputType <> _ProcDataInputType.Summary, StringTable2.GetText(532468), StringTable2.GetText(117597))
                 Legend.TLab(7).TxT.Text = StringTable2.GetText(106846)
                 Legend.TLab(8).TxT.Text = StringTable2.GetText(106846)
             End If

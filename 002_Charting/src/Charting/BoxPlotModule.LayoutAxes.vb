@@ -447,24 +447,24 @@ Partial Module BoxPlotModule
 	''' <summary>
 	''' Draws nothing unless ShowLegend is set.
 	''' </summary>
-	Public Sub DrawLegend(d As BoxPlotStructure, ByRef e As Drawing.Graphics)
+	Public Sub DrawLegend(plot As BoxPlotStructure, ByRef g As Drawing.Graphics)
 		'Draw legend
 		Dim iX As Integer, iY As Integer, t As Integer
 
 		t = 0
-		iX = d.Legend.Left
-		If d.Legend.ShowLegend Then
+		iX = plot.Legend.Left
+		If plot.Legend.ShowLegend Then
 			' iY holds the right edge here and t the bottom; they are not axis indexes.
-			iY = d.Legend.Left + d.Legend.Width
-			t = d.Legend.Top + d.Legend.Height
+			iY = plot.Legend.Left + plot.Legend.Width
+			t = plot.Legend.Top + plot.Legend.Height
 			' The fill comes before the frame so the frame is drawn on top. Both take left, right,
 			' top, bottom.
-			If d.Legend.ShowFill Then LineRenderer.FillLegendArea(d.Legend.Transparency, d.Legend.Fill, iX, iY, d.Legend.Top, t, e)
-			If d.Legend.ShowFrame Then LineRenderer.DrawLegendFrame(d.Legend.Frame, iX, iY, d.Legend.Top, t, e)
+			If plot.Legend.ShowFill Then LineRenderer.FillLegendArea(plot.Legend.Transparency, plot.Legend.Fill, iX, iY, plot.Legend.Top, t, g)
+			If plot.Legend.ShowFrame Then LineRenderer.DrawLegendFrame(plot.Legend.Frame, iX, iY, plot.Legend.Top, t, g)
 			' Sections are laid out before rendering, which draws them with that same section
 			' argument.
-			LegendLayout.LayoutLegendSections(3, d.Legend, e)
-			RenderLegend(3, d, e)
+			LegendLayout.LayoutLegendSections(3, plot.Legend, g)
+			RenderLegend(3, plot, g)
 		End If
 	End Sub
 

@@ -15,7 +15,7 @@ Partial Module BoxPlotModule
         'InitializeDefaults
         'Set all of the values to their initial condition.
         '******************************************************************************
-        Public Sub InitializeDefaults(ByVal d As _ObjectFormatSource)
+        Public Sub InitializeDefaults(ByVal formatSource As _ObjectFormatSource)
             Version = 0
             ' This is the highest segment index, not the element count. Raising it needs a LoadSeg
             ' call for each new index, or those entries keep their default values.
@@ -31,22 +31,22 @@ Partial Module BoxPlotModule
 
             ' Entry 0 has no shape and zero values. The shaped entries run from index 1 to 15,
             ' listed from 100 down to 2.
-            LoadSeg(Segments(0), 1, 0, 0, _PtileSegType.None, d, Color.White)
-            LoadSeg(Segments(1), 1, 25, 100, _PtileSegType.TriangleUp, d, Color.Blue)
-            LoadSeg(Segments(2), 0, 25, 98, _PtileSegType.Rectangle, d, Color.Purple)
-            LoadSeg(Segments(3), 0, 60, 95, _PtileSegType.Rectangle, d, Color.LimeGreen)
-            LoadSeg(Segments(4), 1, 65, 90, _PtileSegType.TrapezoidUp, d, Color.Green)
-            LoadSeg(Segments(5), 0, 70, 85, _PtileSegType.Rectangle, d, Color.Salmon)
-            LoadSeg(Segments(6), 1, 70, 75, _PtileSegType.Rectangle, d, Color.Red)
-            LoadSeg(Segments(7), 0, 70, 65, _PtileSegType.Rectangle, d, Color.Orange)
-            LoadSeg(Segments(8), 1, 100, 55, _PtileSegType.Diamond, d, Color.Yellow)
-            LoadSeg(Segments(9), 1, 70, 45, _PtileSegType.Rectangle, d, Color.Red)
-            LoadSeg(Segments(10), 0, 70, 35, _PtileSegType.Rectangle, d, Color.Red)
-            LoadSeg(Segments(11), 1, 65, 25, _PtileSegType.TrapezoidDown, d, Color.Green)
-            LoadSeg(Segments(12), 0, 50, 15, _PtileSegType.Rectangle, d, Color.Green)
-            LoadSeg(Segments(13), 1, 25, 10, _PtileSegType.TriangleDown, d, Color.Blue)
-            LoadSeg(Segments(14), 0, 25, 5, _PtileSegType.Rectangle, d, Color.Purple)
-            LoadSeg(Segments(15), 0, 35, 2, _PtileSegType.Rectangle, d, Color.Blue)
+            LoadSeg(Segments(0), 1, 0, 0, _PtileSegType.None, formatSource, Color.White)
+            LoadSeg(Segments(1), 1, 25, 100, _PtileSegType.TriangleUp, formatSource, Color.Blue)
+            LoadSeg(Segments(2), 0, 25, 98, _PtileSegType.Rectangle, formatSource, Color.Purple)
+            LoadSeg(Segments(3), 0, 60, 95, _PtileSegType.Rectangle, formatSource, Color.LimeGreen)
+            LoadSeg(Segments(4), 1, 65, 90, _PtileSegType.TrapezoidUp, formatSource, Color.Green)
+            LoadSeg(Segments(5), 0, 70, 85, _PtileSegType.Rectangle, formatSource, Color.Salmon)
+            LoadSeg(Segments(6), 1, 70, 75, _PtileSegType.Rectangle, formatSource, Color.Red)
+            LoadSeg(Segments(7), 0, 70, 65, _PtileSegType.Rectangle, formatSource, Color.Orange)
+            LoadSeg(Segments(8), 1, 100, 55, _PtileSegType.Diamond, formatSource, Color.Yellow)
+            LoadSeg(Segments(9), 1, 70, 45, _PtileSegType.Rectangle, formatSource, Color.Red)
+            LoadSeg(Segments(10), 0, 70, 35, _PtileSegType.Rectangle, formatSource, Color.Red)
+            LoadSeg(Segments(11), 1, 65, 25, _PtileSegType.TrapezoidDown, formatSource, Color.Green)
+            LoadSeg(Segments(12), 0, 50, 15, _PtileSegType.Rectangle, formatSource, Color.Green)
+            LoadSeg(Segments(13), 1, 25, 10, _PtileSegType.TriangleDown, formatSource, Color.Blue)
+            LoadSeg(Segments(14), 0, 25, 5, _PtileSegType.Rectangle, formatSource, Color.Purple)
+            LoadSeg(Segments(15), 0, 35, 2, _PtileSegType.Rectangle, formatSource, Color.Blue)
 
         End Sub
 

@@ -3,66 +3,66 @@ Partial Module BoxPlotModule
 
 #Region "Box Plot"
 
-    Public Sub PopulatePlotData(ByRef d As ChartStructures.DataLimitsType, ByRef e As BoxPlotInStructure, ByVal g As BRAVATRO.Enums._ProcDataInputType)
+    Public Sub PopulatePlotData(ByRef limits As ChartStructures.DataLimitsType, ByRef plotIn As BoxPlotInStructure, ByVal inputType As BRAVATRO.Enums._ProcDataInputType)
 
         Dim i, n As Integer
 
-        e.SPL.Labels.SetDefaults()
+        plotIn.SPL.Labels.SetDefaults()
 
         Dim YMin As Double = 3.0#
         Dim YMax As Double = 118.0#
         ' Element 0 is a placeholder because rows read p(1) onward. The values from YMin to YMax
         ' give the sample boxes and whiskers a spread.
         Dim p() As Double = {0.0#, YMin, 5.0#, 10.0#, 11.0#, 12.0#, 13.0#, 14.0#, 15.0#, 20.0#, 21.0#, 22.0#, 23.0#, 24.0#, 25.0#, 26.0#, 27.0#, 28.0#, 29.0#, 30.0#, 31.0#, 32.0#, 33.0#, 34.0#, 35.0#, 36.0#, 37.0#, 38.0#, 39.0#, 40.0#, 45.0#, 46.0#, 47.0#, 48.0#, 49.0#, 50.0#, 55.0#, 57.0#, 83.0#, YMax}
-        If g = BRAVATRO.Enums._ProcDataInputType.Summary Then
+        If inputType = BRAVATRO.Enums._ProcDataInputType.Summary Then
             ' Summary input gets one value per group: (118 - 3) / 2 = 57.5.
             p = New Double(1) {0.0#, (YMax - YMin) / 2.0#}
-            d.NumPointsPerGroup = 1
+            limits.NumPointsPerGroup = 1
         Else
             p = New Double() {0.0#, YMin, 5.0#, 10.0#, 11.0#, 12.0#, 13.0#, 14.0#, 15.0#, 20.0#, 21.0#, 22.0#, 23.0#, 24.0#, 25.0#, 26.0#, 27.0#, 28.0#, 29.0#, 30.0#, 31.0#, 32.0#, 33.0#, 34.0#, 35.0#, 36.0#, 37.0#, 38.0#, 39.0#, 40.0#, 45.0#, 46.0#, 47.0#, 48.0#, 49.0#, 50.0#, 55.0#, 57.0#, 83.0#, YMax}
             ' The upper bound is used rather than the length because index 0 is skipped, so 40
             ' entries give 39 points.
-            d.NumPointsPerGroup = p.GetUpperBound(0)
+            limits.NumPointsPerGroup = p.GetUpperBound(0)
         End If
 
-        e.SPL.NumGrp1s = MathHelper.ScaleValue(d.NumGroups, 1)
-        e.SPL.NumGrp2s = MathHelper.ScaleValue(d.NumSubGroups, 1)
-        e.SPL.NumGroups = e.SPL.NumGrp1s * e.SPL.NumGrp2s
-        e.SPL.NumRows = e.SPL.NumGroups * d.NumPointsPerGroup
+        plotIn.SPL.NumGrp1s = MathHelper.ScaleValue(limits.NumGroups, 1)
+        plotIn.SPL.NumGrp2s = MathHelper.ScaleValue(limits.NumSubGroups, 1)
+        plotIn.SPL.NumGroups = plotIn.SPL.NumGrp1s * plotIn.SPL.NumGrp2s
+        plotIn.SPL.NumRows = plotIn.SPL.NumGroups * limits.NumPointsPerGroup
 
         ' Set up group names. Each is automatically filled in with the group number.
-        ReDim e.SPL.GroupName(e.SPL.NumGroups)
-        For i = 1 To e.SPL.NumGroups
-            e.SPL.GroupName(i) = StringTable2.GetText(60663) & CStr(i)
+        ReDim plotIn.SPL.GroupName(plotIn.SPL.NumGroups)
+        For i = 1 To plotIn.SPL.NumGroups
+            plotIn.SPL.GroupName(i) = StringTable2.GetText(60663) & CStr(i)
         Next
-        ReDim e.SPL.Grp1Name(d.NumGroups)
+        ReDim plotIn.SPL.Grp1Name(limits.NumGroups)
         ' Without subgroups, the top-level groups use a different label text.
-        If e.SPL.NumGrp2s = 1 Then
-            For i = 1 To d.NumGroups
-                e.SPL.Grp1Name(i) = StringTable2.GetText(171794) & CStr(i)
+        If plotIn.SPL.NumGrp2s = 1 Then
+            For i = 1 To limits.NumGroups
+                plotIn.SPL.Grp1Name(i) = StringTable2.GetText(171794) & CStr(i)
             Next
         Else
-            For i = 1 To d.NumGroups
-                e.SPL.Grp1Name(i) = StringTable2.GetText(531772) & CStr(i)
+            For i = 1 To limits.NumGroups
+                plotIn.SPL.Grp1Name(i) = StringTable2.GetText(531772) & CStr(i)
             Next
         End If
 
-        ReDim e.SPL.Grp2Name(d.NumSubGroups)
-        For i = 1 To d.NumSubGroups
-            e.SPL.Grp2Name(i) = StringTable2.GetText(531779) & CStr(i)
+        ReDim plotIn.SPL.Grp2Name(limits.NumSubGroups)
+        For i = 1 To limits.NumSubGroups
+            plotIn.SPL.Grp2Name(i) = StringTable2.GetText(531779) & CStr(i)
         Next
 
         ' Rows are 1-based, so slot 0 stays unused.
-        e.XYData = New ChartStructures.PlotArrayType(e.SPL.NumRows) {}
+        plotIn.XYData = New ChartStructures.PlotArrayType(plotIn.SPL.NumRows) {}
         Dim j As Integer = 0
 
         Dim ee As Integer = 0
-        For gg As Integer = 1 To d.NumGroups
-            For ff As Integer = 1 To d.NumSubGroups
+        For gg As Integer = 1 To limits.NumGroups
+            For ff As Integer = 1 To limits.NumSubGroups
                 ee = ee + 1
-                For g1 As Integer = 1 To d.NumPointsPerGroup ' This would be the inner loop
+                For g1 As Integer = 1 To limits.NumPointsPerGroup ' This would be the inner loop
                     j = j + 1
-                    With e.XYData(j)
+                    With plotIn.XYData(j)
                         .Grp1 = gg
                         .Grp2 = ff
                         .Group = ee
@@ -72,7 +72,7 @@ Partial Module BoxPlotModule
                         .F = 1.0#
                         .X = gg
                         .Text = j.ToString
-                        If g = BRAVATRO.Enums._ProcDataInputType.Summary Then ' Different procs require you to put the +/- variables in different locations.
+                        If inputType = BRAVATRO.Enums._ProcDataInputType.Summary Then ' Different procs require you to put the +/- variables in different locations.
                             ' The bounds are Y plus or minus 5%. For Y = 57.5 that is 54.625 to
                             ' 60.375.
                             .ErrY.UserDelta = .Y / 20
@@ -84,14 +84,14 @@ Partial Module BoxPlotModule
             Next ff
         Next gg
 
-        If d.Custom = 1 Then ' 'Custom' means that the user wants to set his own plot ranges instead of using the default.
+        If limits.Custom = 1 Then ' 'Custom' means that the user wants to set his own plot ranges instead of using the default.
             Dim Axis As ChartStructures.AxisParmsType
-            Axis.Ref.MinPlot = d.YMin
-            Axis.Ref.MaxPlot = d.YMax
+            Axis.Ref.MinPlot = limits.YMin
+            Axis.Ref.MaxPlot = limits.YMax
             Axis.Scale = 1
             ' j is the count of rows written. The sample range 3 to 118 is mapped onto the user's
             ' limits.
-            RescalePlotData(j, YMin, YMax, Axis, e.XYData, g)
+            RescalePlotData(j, YMin, YMax, Axis, plotIn.XYData, inputType)
         End If
 
     End Sub
