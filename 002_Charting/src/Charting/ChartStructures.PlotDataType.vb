@@ -378,9 +378,9 @@ Partial Module ChartStructures
 		End Function
 
 		''' <summary>Reads what Serialize writes; ten fields or fewer give the Initialize defaults.</summary>
-		Friend Sub ParseText(ByVal d As String)
+		Friend Sub ParseText(ByVal text As String)
 			Dim c() As String = {StringTable2.GetText(2624)}
-			If LineParser.ParseFields(d, ReportSettings.ChDel2, c) <= 10 Then
+			If LineParser.ParseFields(text, ReportSettings.ChDel2, c) <= 10 Then
 				Initialize()
 				Exit Sub
 			End If

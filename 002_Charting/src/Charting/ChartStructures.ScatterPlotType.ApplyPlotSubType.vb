@@ -12,11 +12,11 @@ Partial Module ChartStructures
         ''' survives it. Subtype 11 differs most: it gets three legend group labels, no regression
         ''' line and no individual-confidence fill.
         ''' </summary>
-        Friend Sub ApplyPlotSubType(ByVal d As Integer)
+        Friend Sub ApplyPlotSubType(ByVal subType As Integer)
 
             ' The subtype is stored first because the Select below reads Me.PlotSubType. The later
-            ' Select blocks read d, which holds the same value.
-            Me.PlotSubType = d
+            ' Select blocks read subType, which holds the same value.
+            Me.PlotSubType = subType
 
             ' Every array must be allocated here, before any element is assigned. Later steps
             ' index Axis(0) to Axis(3), GridLine1 and GridLine2 (0 to 1), and DataBar, DataLine
@@ -191,7 +191,7 @@ Partial Module ChartStructures
             ' Subtype 11 writes to GLab(1) to GLab(3), so NumGLab, taken from
             ' ReportSettings.MaxSymbols, must be at least 3. A smaller value throws
             ' IndexOutOfRangeException here.
-            If d = 11 Then
+            If subType = 11 Then
                 Me.Legend.GLab(1).TxT.Text = StringTable2.GetText(534425)
                 Me.Legend.GLab(2).TxT.Text = StringTable2.GetText(534442)
                 Me.Legend.GLab(3).TxT.Text = StringTable2.GetText(529163)
@@ -313,7 +313,7 @@ Partial Module ChartStructures
 
 
             'REGRESSION LINE
-            Select Case d
+            Select Case subType
                 Case 11
                     Me.RegLine.Active = 0
                 Case Else
@@ -454,7 +454,7 @@ Partial Module ChartStructures
             Me.ProbEllipse.Alpha = 0.05
 
             'FILLS
-            Select Case d
+            Select Case subType
                 Case 11
                     Me.CLIndFill.Active = _YesNo.No
                 Case 20

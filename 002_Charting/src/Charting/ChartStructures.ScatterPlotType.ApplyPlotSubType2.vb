@@ -9,12 +9,12 @@ Partial Module ChartStructures
         ''' <summary>
         ''' Resets Scatterplot
         ''' </summary>
-        Friend Sub ApplyPlotSubType2(ByVal d As Integer)
-            ' Rebuilds every scatter plot setting for subtype d. Arrays are re-created with ReDim
-            ' without Preserve, so earlier contents are dropped. d is stored here and later picks
+        Friend Sub ApplyPlotSubType2(ByVal subType As Integer)
+            ' Rebuilds every scatter plot setting for subType. Arrays are re-created with ReDim
+            ' without Preserve, so earlier contents are dropped. subType is stored here and later picks
             ' the axis title text only: 31 uses one pair of strings, every other value uses
             ' another.
-            PlotSubType = d
+            PlotSubType = subType
             ' Axis(0) to Axis(3) are all written below, so this call must leave Axis with an upper
             ' bound of at least 3.
             ChartHelpers.InitializeAxes(3, Axis)
@@ -560,7 +560,7 @@ Partial Module ChartStructures
             End With
             ' Within each case, Axis(0) and Axis(1) share one string and Axis(2) and Axis(3) share
             ' another. The first SetText argument is 1 only for the active axes 0 and 3.
-            Select Case d
+            Select Case subType
 
                 Case 31
                     Axis(0).Label.SetText(1, StringTable2.GetText(534467))

@@ -10,11 +10,11 @@ Partial Friend Module ChartStructures
         ''' its index, so the read order here must match the write order exactly. Inserting or
         ''' removing a read shifts every later field.
         ''' </summary>
-        Friend Sub ParseTextPrimary(ByVal d As String)
+        Friend Sub ParseTextPrimary(ByVal text As String)
             ' The array starts with one element so that index 0 is filled before parsing. Real
             ' fields begin at index 1, which is why i is advanced before each read.
             Dim DIVX() As String = {StringTable2.GetText(2624)}
-            Dim NRead As Int32 = LineParser.ParseFields(d, ReportSettings.PrimaryParseKey, DIVX)
+            Dim NRead As Int32 = LineParser.ParseFields(text, ReportSettings.PrimaryParseKey, DIVX)
             ' Ten or fewer fields means the text held no saved chart, so the chart is rebuilt from
             ' defaults for its current subtype.
             If NRead <= 10 Then
@@ -169,11 +169,11 @@ Partial Friend Module ChartStructures
         ''' DataLabel fields after the axes and no Line45 fields at the end. Every field after the
         ''' axes therefore sits four positions earlier than in the primary layout.
         ''' </summary>
-        Friend Sub ParseTextSecondary(ByVal d As String)
+        Friend Sub ParseTextSecondary(ByVal text As String)
             Dim DIVX() As String = {StringTable2.GetText(2624)}
             ' A different parse key from the primary reader is used here. Text written for one
             ' layout must be read with its own reader.
-            Dim NRead As Int32 = LineParser.ParseFields(d, ReportSettings.SecondaryParseKey, DIVX)
+            Dim NRead As Int32 = LineParser.ParseFields(text, ReportSettings.SecondaryParseKey, DIVX)
             ' On too few fields this reader calls ApplyPlotSubType rather than Initialize, so it
             ' does not take the same fallback path as the primary reader.
             If NRead <= 10 Then
