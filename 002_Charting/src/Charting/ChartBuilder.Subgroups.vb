@@ -358,10 +358,10 @@ Partial Friend NotInheritable Class ChartBuilder
    ''' <summary>
    ''' Widens each segment to the grid rows holding its observations. For example, if a segment
    ''' covered data rows 10 to 25 and those rows landed in subgroups 3 to 5, it becomes rFirst = 3
-   ''' and RLast = 5. A d of 0 leaves a segment unset, because 0 is the unset marker.
+   ''' and RLast = 5. A groupRow of 0 leaves a segment unset, because 0 is the unset marker.
    ''' </summary>
-   Private Sub RecordRowSegment(ByVal d As Integer)
-      'called after each update. d is the array
+   Private Sub RecordRowSegment(ByVal groupRow As Integer)
+      'called after each update. groupRow is the array
       'element the current obs is stored in.
       'The Row is _currentRow
 
@@ -375,11 +375,11 @@ Partial Friend NotInheritable Class ChartBuilder
             ' *** Found it
             If _chartParams.CalcRows.rFirst(i) = 0 Then
                ' *** Make sure that rFirst() is set... Find first
-               _chartParams.CalcRows.rFirst(i) = d
+               _chartParams.CalcRows.rFirst(i) = groupRow
             End If
-            If d > _chartParams.CalcRows.RLast(i) Then
+            If groupRow > _chartParams.CalcRows.RLast(i) Then
                ' *** Find Last
-               _chartParams.CalcRows.RLast(i) = d
+               _chartParams.CalcRows.RLast(i) = groupRow
             End If
          End If
       Next i
@@ -389,11 +389,11 @@ Partial Friend NotInheritable Class ChartBuilder
             ' *** Found it
             If _chartParams.ChartRows.rFirst(i) = 0 Then
                ' *** Make sure that rFirst() is set... Find first
-               _chartParams.ChartRows.rFirst(i) = d
+               _chartParams.ChartRows.rFirst(i) = groupRow
             End If
-            If d > _chartParams.ChartRows.RLast(i) Then
+            If groupRow > _chartParams.ChartRows.RLast(i) Then
                ' *** Find Last
-               _chartParams.ChartRows.RLast(i) = d
+               _chartParams.ChartRows.RLast(i) = groupRow
             End If
          End If
       Next i

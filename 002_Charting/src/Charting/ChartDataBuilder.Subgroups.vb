@@ -290,23 +290,23 @@ Partial Friend NotInheritable Class ChartDataBuilder
     ''' _currentRow is widened to include d. For example, worksheet rows 10 to 20 that land in group
     ''' rows 3 to 5 give rFirst 3 and RLast 5.
     ''' </summary>
-    Private Sub ExtendSegmentRows(ByVal d As Integer)
+    Private Sub ExtendSegmentRows(ByVal groupRow As Integer)
 
         Dim e As Integer
 
         'Store the current row as the first row of the group if appropriate
         For e = 1 To _parameters.CalcRows.NumSegments
             If _currentRow >= _parameters.CalcRows.rFirstHold(e) And _currentRow <= _parameters.CalcRows.RLastHold(e) Then
-                ' A call made before the first group exists passes d = 0. That leaves rFirst at
+                ' A call made before the first group exists passes groupRow = 0. That leaves rFirst at
                 ' zero and does not raise RLast, so it changes nothing.
-                If _parameters.CalcRows.rFirst(e) = 0 Then _parameters.CalcRows.rFirst(e) = d
-                If d > _parameters.CalcRows.RLast(e) Then _parameters.CalcRows.RLast(e) = d
+                If _parameters.CalcRows.rFirst(e) = 0 Then _parameters.CalcRows.rFirst(e) = groupRow
+                If groupRow > _parameters.CalcRows.RLast(e) Then _parameters.CalcRows.RLast(e) = groupRow
             End If
         Next
         For e = 1 To _parameters.ChartRows.NumSegments
             If _currentRow >= _parameters.ChartRows.rFirstHold(e) And _currentRow <= _parameters.ChartRows.RLastHold(e) Then
-                If _parameters.ChartRows.rFirst(e) = 0 Then _parameters.ChartRows.rFirst(e) = d
-                If d > _parameters.ChartRows.RLast(e) Then _parameters.ChartRows.RLast(e) = d
+                If _parameters.ChartRows.rFirst(e) = 0 Then _parameters.ChartRows.rFirst(e) = groupRow
+                If groupRow > _parameters.ChartRows.RLast(e) Then _parameters.ChartRows.RLast(e) = groupRow
             End If
         Next
 

@@ -299,22 +299,22 @@ Partial Friend NotInheritable Class ChartParameters
 	''' numbers. For example, a segment covering rows 1 to 10 with subgroups of 5 ends with rFirst 1
 	''' and RLast 2.
 	''' </summary>
-	Private Sub UpdateSegmentRanges(ByVal d As Integer)
+	Private Sub UpdateSegmentRanges(ByVal groupRow As Integer)
 		Dim i As Integer
 		For i = 1 To _chartParams.CalcRows.NumSegments
 			If CurrentRow >= _chartParams.CalcRows.rFirstHold(i) And CurrentRow <= _chartParams.CalcRows.RLastHold(i) Then
-				' Zero means no subgroup has been assigned yet, so the first nonzero d becomes the
+				' Zero means no subgroup has been assigned yet, so the first nonzero groupRow becomes the
 				' start of the range. This depends on BackupSegmentRows having cleared the arrays.
-				If _chartParams.CalcRows.rFirst(i) = 0 Then _chartParams.CalcRows.rFirst(i) = d
+				If _chartParams.CalcRows.rFirst(i) = 0 Then _chartParams.CalcRows.rFirst(i) = groupRow
 				' RLast keeps the highest subgroup number seen, so calling again for the same
 				' subgroup changes nothing.
-				If d > _chartParams.CalcRows.RLast(i) Then _chartParams.CalcRows.RLast(i) = d
+				If groupRow > _chartParams.CalcRows.RLast(i) Then _chartParams.CalcRows.RLast(i) = groupRow
 			End If
 		Next i
 		For i = 1 To _chartParams.ChartRows.NumSegments
 			If CurrentRow >= _chartParams.ChartRows.rFirstHold(i) And CurrentRow <= _chartParams.ChartRows.RLastHold(i) Then
-				If _chartParams.ChartRows.rFirst(i) = 0 Then _chartParams.ChartRows.rFirst(i) = d
-				If d > _chartParams.ChartRows.RLast(i) Then _chartParams.ChartRows.RLast(i) = d
+				If _chartParams.ChartRows.rFirst(i) = 0 Then _chartParams.ChartRows.rFirst(i) = groupRow
+				If groupRow > _chartParams.ChartRows.RLast(i) Then _chartParams.ChartRows.RLast(i) = groupRow
 			End If
 		Next i
 	End Sub

@@ -277,26 +277,26 @@ Namespace Charting
 
         ''' <summary>
         ''' For every segment whose held source-row range contains CurrentRow, widens that segment's
-        ''' range of subgroup numbers to include d. A zero rFirst means unset, and d never decreases
-        ''' within a pass, so the first d recorded is the lowest. Example: source rows of a segment
-        ''' landing in subgroups 3 and 4 give rFirst 3 and RLast 4. A d of 0, before any subgroup
+        ''' range of subgroup numbers to include groupRow. A zero rFirst means unset, and groupRow never decreases
+        ''' within a pass, so the first groupRow recorded is the lowest. Example: source rows of a segment
+        ''' landing in subgroups 3 and 4 give rFirst 3 and RLast 4. A groupRow of 0, before any subgroup
         ''' starts, changes nothing.
         ''' </summary>
-        Private Sub RecordSegmentRow(ByVal d As Integer)
+        Private Sub RecordSegmentRow(ByVal groupRow As Integer)
             For s As Integer = 1 To Parameters.CalcRows.NumSegments
                 If CurrentRow >= Parameters.CalcRows.rFirstHold(s) And _
                     CurrentRow <= Parameters.CalcRows.RLastHold(s) Then
 
-                    If Parameters.CalcRows.rFirst(s) = 0 Then Parameters.CalcRows.rFirst(s) = d
-                    If d > Parameters.CalcRows.RLast(s) Then Parameters.CalcRows.RLast(s) = d
+                    If Parameters.CalcRows.rFirst(s) = 0 Then Parameters.CalcRows.rFirst(s) = groupRow
+                    If groupRow > Parameters.CalcRows.RLast(s) Then Parameters.CalcRows.RLast(s) = groupRow
                 End If
             Next s
 
             For s As Integer = 1 To Parameters.ChartRows.NumSegments
                 If CurrentRow >= Parameters.ChartRows.rFirstHold(s) And _
                     CurrentRow <= Parameters.ChartRows.RLastHold(s) Then
-                    If Parameters.ChartRows.rFirst(s) = 0 Then Parameters.ChartRows.rFirst(s) = d
-                    If d > Parameters.ChartRows.RLast(s) Then Parameters.ChartRows.RLast(s) = d
+                    If Parameters.ChartRows.rFirst(s) = 0 Then Parameters.ChartRows.rFirst(s) = groupRow
+                    If groupRow > Parameters.ChartRows.RLast(s) Then Parameters.ChartRows.RLast(s) = groupRow
                 End If
             Next s
         End Sub
