@@ -6,12 +6,12 @@ Imports BRAVATRO.Enums
 Namespace Charting
     Partial Friend Module BoxPlotModule
         ''' <summary>
-        ''' Builds one box-plot page into the metafile named by d.SPL.MetaFileName. The axes in e
+        ''' Builds one box-plot page into the metafile named by plotIn.SPL.MetaFileName. The axes in plot
         ''' are swapped in place for landscape, and label texts are built here and reset at the end.
-        ''' Any early Exit Sub (no metafile, or a cancellation request from g) also skips that final
+        ''' Any early Exit Sub (no metafile, or a cancellation request from worker) also skips that final
         ''' text reset.
         ''' </summary>
-        Public Sub DrawBoxPlot(ByRef d As BoxPlotInStructure, ByRef e As BoxPlotStructure, ByRef g As BackgroundWorker)
+        Public Sub DrawBoxPlot(ByRef plotIn As BoxPlotInStructure, ByRef plot As BoxPlotStructure, ByRef worker As BackgroundWorker)
             Dim densityPoints(,) As RangeDefinitions.DensityPoint
             Dim densityTrace As ChartStructures.DensityTraceType
             Dim fiveNumSummaries() As ChartStructures.FiveNumberSummaryType
@@ -81,13 +81,13 @@ Namespace Charting
 
             '******************************************************************************
             'Global variables
-            e.SetPlotTypeAndFactors()
-            If FileHelpers.TextLength(d.SPL.MetaFileName) <> 0 Then
-                FileHelpers.DeleteFile(d.SPL.MetaFileName)
+            plot.SetPlotTypeAndFactors()
+            If FileHelpers.TextLength(plotIn.SPL.MetaFileName) <> 0 Then
+                FileHelpers.DeleteFile(plotIn.SPL.MetaFileName)
             End If
-            e.MFName = d.SPL.MetaFileName
-            e.Meta.SetOrientation(e.PD.Orientation)
-            e.PD.Reset()
+            plot.MFName = plotIn.SPL.MetaFileName
+            plot.Meta.SetOrientation(plot.PD.Orientation)
+            plot.PD.Reset()
 
             topSide = 2
             bottomSide = 3
@@ -98,101 +98,101 @@ Namespace Charting
             ' at the top (Hi) and bottom (Lo), and the numeric axes at the left (Lo) and right
             ' (Hi). Landscape moves the group axes to the right (Hi) and left (Lo), and the
             ' numeric axes to the top (Hi) and bottom (Lo).
-            Select Case e.PD.Orientation
+            Select Case plot.PD.Orientation
                 Case ReportPrinter.Orientation2.Portrait
-                    e.Meta.HiGrp = 2
-                    e.Meta.LoGrp = 3
-                    e.Meta.LoNum = 0
-                    e.Meta.HiNum = 1
-                    e.Meta.HiHort = e.Meta.HiGrp
-                    e.Meta.LoHort = e.Meta.LoGrp
-                    e.Meta.HiVert = e.Meta.HiNum
-                    e.Meta.LoVert = e.Meta.LoNum
-                    e.Meta.HortDirection = 3
-                    e.Meta.VertDirection = 5
-                    e.Meta.Rotated = False
+                    plot.Meta.HiGrp = 2
+                    plot.Meta.LoGrp = 3
+                    plot.Meta.LoNum = 0
+                    plot.Meta.HiNum = 1
+                    plot.Meta.HiHort = plot.Meta.HiGrp
+                    plot.Meta.LoHort = plot.Meta.LoGrp
+                    plot.Meta.HiVert = plot.Meta.HiNum
+                    plot.Meta.LoVert = plot.Meta.LoNum
+                    plot.Meta.HortDirection = 3
+                    plot.Meta.VertDirection = 5
+                    plot.Meta.Rotated = False
                 Case ReportPrinter.Orientation2.Landscape
-                    e.Meta.HiGrp = 1
-                    e.Meta.LoGrp = 0
-                    e.Meta.LoNum = 3
-                    e.Meta.HiNum = 2
-                    e.Meta.HiHort = e.Meta.HiNum
+                    plot.Meta.HiGrp = 1
+                    plot.Meta.LoGrp = 0
+                    plot.Meta.LoNum = 3
+                    plot.Meta.HiNum = 2
+                    plot.Meta.HiHort = plot.Meta.HiNum
 
-                    e.Meta.LoHort = e.Meta.LoNum
-                    e.Meta.HiVert = e.Meta.HiGrp
-                    e.Meta.LoVert = e.Meta.LoGrp
-                    e.Meta.HortDirection = 5
-                    e.Meta.VertDirection = 3
+                    plot.Meta.LoHort = plot.Meta.LoNum
+                    plot.Meta.HiVert = plot.Meta.HiGrp
+                    plot.Meta.LoVert = plot.Meta.LoGrp
+                    plot.Meta.HortDirection = 5
+                    plot.Meta.VertDirection = 3
 
                     'These axes must exchange so that the axes of a rotated graph keep their type and scale
-                    e.Meta.Rotated = True
+                    plot.Meta.Rotated = True
                     ' All four axes are cloned before any slot is overwritten, so each swap reads
                     ' an original axis rather than one already replaced. The mapping is 0<->3 and
                     ' 1<->2. Assigning clones keeps the new slots independent of the saved copies.
                     ReDim savedAxes(3)
                     For axisNum = 0 To 3
-                        savedAxes(axisNum) = CType(e.Axis(axisNum).Clone, ChartStructures.AxisParmsType)
+                        savedAxes(axisNum) = CType(plot.Axis(axisNum).Clone, ChartStructures.AxisParmsType)
                     Next axisNum
-                    e.Axis(0) = CType(savedAxes(3).Clone, ChartStructures.AxisParmsType)
-                    e.Axis(1) = CType(savedAxes(2).Clone, ChartStructures.AxisParmsType)
-                    e.Axis(2) = CType(savedAxes(1).Clone, ChartStructures.AxisParmsType)
-                    e.Axis(3) = CType(savedAxes(0).Clone, ChartStructures.AxisParmsType)
+                    plot.Axis(0) = CType(savedAxes(3).Clone, ChartStructures.AxisParmsType)
+                    plot.Axis(1) = CType(savedAxes(2).Clone, ChartStructures.AxisParmsType)
+                    plot.Axis(2) = CType(savedAxes(1).Clone, ChartStructures.AxisParmsType)
+                    plot.Axis(3) = CType(savedAxes(0).Clone, ChartStructures.AxisParmsType)
             End Select
-            xIndex = e.Meta.iX
-            yIndex = e.Meta.iY
+            xIndex = plot.Meta.iX
+            yIndex = plot.Meta.iY
             '*****************************************************************************
             'Getting the metafile stream
 
-            Using metafile As Metafile = AxisRangeCalculator.CreateMetafile(e.MFName)
+            Using metafile As Metafile = AxisRangeCalculator.CreateMetafile(plot.MFName)
                 If IsNothing(metafile) = True Then Exit Sub
                 Using ghPlot As Graphics = Graphics.FromImage(metafile)
                     ghPlot.SmoothingMode = SmoothingMode.AntiAlias
                     ghPlot.TextRenderingHint = ReportSettings.TextHint
 
-                    HullPlotting.SetHPParams(e.HP)
+                    HullPlotting.SetHPParams(plot.HP)
 
                     '*****************************************************************************
 
-                    AxisRangeCalculator.LinkAxes(e.Axis(e.Meta.HiGrp), e.Axis(e.Meta.LoNum))
-                    AxisRangeCalculator.LinkAxes(e.Axis(e.Meta.LoGrp), e.Axis(e.Meta.HiNum))
+                    AxisRangeCalculator.LinkAxes(plot.Axis(plot.Meta.HiGrp), plot.Axis(plot.Meta.LoNum))
+                    AxisRangeCalculator.LinkAxes(plot.Axis(plot.Meta.LoGrp), plot.Axis(plot.Meta.HiNum))
 
-                    ChartAxisHelpers.InitAxis(e.Meta.HiGrp, e.Axis(e.Meta.HiGrp))
-                    ChartAxisHelpers.InitAxis(e.Meta.LoGrp, e.Axis(e.Meta.LoGrp))
-                    ChartAxisHelpers.InitAxis(e.Meta.LoNum, e.Axis(e.Meta.LoNum))
-                    ChartAxisHelpers.InitAxis(e.Meta.HiNum, e.Axis(e.Meta.HiNum))
+                    ChartAxisHelpers.InitAxis(plot.Meta.HiGrp, plot.Axis(plot.Meta.HiGrp))
+                    ChartAxisHelpers.InitAxis(plot.Meta.LoGrp, plot.Axis(plot.Meta.LoGrp))
+                    ChartAxisHelpers.InitAxis(plot.Meta.LoNum, plot.Axis(plot.Meta.LoNum))
+                    ChartAxisHelpers.InitAxis(plot.Meta.HiNum, plot.Axis(plot.Meta.HiNum))
 
                     'Get all data table information dimensions and arrays
-                    e.BD.NumGroups = MathHelper.ScaleValue(d.SPL.NumGroups, 1)
-                    e.BD.NumGrp1s = MathHelper.ScaleValue(d.SPL.NumGrp1s, 1)
-                    e.BD.NumGrp2s = MathHelper.ScaleValue(d.SPL.NumGrp2s, 1)
-                    ReDim e.BD.GroupName(e.BD.NumGroups)
-                    ReDim e.BD.Grp1Name(e.BD.NumGrp1s)
-                    ReDim e.BD.Grp2Name(e.BD.NumGrp2s)
-                    For groupNum = 1 To e.BD.NumGroups
-                        e.BD.GroupName(groupNum) = d.SPL.GroupName(groupNum)
+                    plot.BD.NumGroups = MathHelper.ScaleValue(plotIn.SPL.NumGroups, 1)
+                    plot.BD.NumGrp1s = MathHelper.ScaleValue(plotIn.SPL.NumGrp1s, 1)
+                    plot.BD.NumGrp2s = MathHelper.ScaleValue(plotIn.SPL.NumGrp2s, 1)
+                    ReDim plot.BD.GroupName(plot.BD.NumGroups)
+                    ReDim plot.BD.Grp1Name(plot.BD.NumGrp1s)
+                    ReDim plot.BD.Grp2Name(plot.BD.NumGrp2s)
+                    For groupNum = 1 To plot.BD.NumGroups
+                        plot.BD.GroupName(groupNum) = plotIn.SPL.GroupName(groupNum)
                     Next groupNum
-                    For groupNum = 1 To e.BD.NumGrp1s
-                        e.BD.Grp1Name(groupNum) = d.SPL.Grp1Name(groupNum)
+                    For groupNum = 1 To plot.BD.NumGrp1s
+                        plot.BD.Grp1Name(groupNum) = plotIn.SPL.Grp1Name(groupNum)
                     Next groupNum
-                    For groupNum = 1 To e.BD.NumGrp2s
-                        e.BD.Grp2Name(groupNum) = d.SPL.Grp2Name(groupNum)
+                    For groupNum = 1 To plot.BD.NumGrp2s
+                        plot.BD.Grp2Name(groupNum) = plotIn.SPL.Grp2Name(groupNum)
                     Next groupNum
 
-                    e.PD.NumGroups = d.SPL.NumGroups
+                    plot.PD.NumGroups = plotIn.SPL.NumGroups
 
                     ' Capacity starts at the row count, but a row with F greater than 1 becomes F
                     ' points, so count can pass it. The arrays then grow 1000 slots at a time and
                     ' are trimmed back to count after the loop.
-                    capacity = d.SPL.NumRows
+                    capacity = plotIn.SPL.NumRows
                     count = 0
                     ReDim plotData(capacity)
 
-                    grpScale = e.Axis(e.Meta.HiGrp).Scale
-                    numScale = e.Axis(e.Meta.LoNum).Scale
-                    grpMinPlot = e.Axis(e.Meta.LoGrp).Ref.MinPlot
-                    grpMaxPlot = e.Axis(e.Meta.LoGrp).Ref.MaxPlot
-                    numMinPlot = e.Axis(e.Meta.LoNum).Ref.MinPlot
-                    numMaxPlot = e.Axis(e.Meta.LoNum).Ref.MaxPlot
+                    grpScale = plot.Axis(plot.Meta.HiGrp).Scale
+                    numScale = plot.Axis(plot.Meta.LoNum).Scale
+                    grpMinPlot = plot.Axis(plot.Meta.LoGrp).Ref.MinPlot
+                    grpMaxPlot = plot.Axis(plot.Meta.LoGrp).Ref.MaxPlot
+                    numMinPlot = plot.Axis(plot.Meta.LoNum).Ref.MinPlot
+                    numMaxPlot = plot.Axis(plot.Meta.LoNum).Ref.MaxPlot
 
                     ' The values +/-1.7E+308 act as "not set yet" markers. The fallback checks
                     ' after the range extension and the skip test on yValue compare against these
@@ -210,20 +210,20 @@ Namespace Charting
                     ReDim groups(capacity)
                     findDataRange = False
 
-                    ReDim e.BD.iGroup(e.BD.NumGrp1s, e.BD.NumGrp2s)
-                    ReDim e.BD.iGrp1(e.BD.NumGroups)
-                    ReDim e.BD.iGrp2(e.BD.NumGroups)
+                    ReDim plot.BD.iGroup(plot.BD.NumGrp1s, plot.BD.NumGrp2s)
+                    ReDim plot.BD.iGrp1(plot.BD.NumGroups)
+                    ReDim plot.BD.iGrp2(plot.BD.NumGroups)
 
                     ' The data range is collected and the points rescaled only on a non-reset page
                     ' that is not custom. Otherwise dataMin and dataMax keep their markers and
                     ' RescalePlotData is not called.
-                    If d.SPL.GraphicsInitType <> _GraphicsInitType.ResetPage AndAlso e.Ex.Custom = False Then
+                    If plotIn.SPL.GraphicsInitType <> _GraphicsInitType.ResetPage AndAlso plot.Ex.Custom = False Then
                         findDataRange = True
                     End If
-                    For row = 1 To d.SPL.NumRows
+                    For row = 1 To plotIn.SPL.NumRows
                         ' Rows with a frequency of zero or less contribute no points at all.
-                        If d.XYData(row).F > 0.0 Then
-                            With d.XYData(row)
+                        If plotIn.XYData(row).F > 0.0 Then
+                            With plotIn.XYData(row)
                                 ChartHelpers.ValidateAxisValue(.Grp1, grpScale, grpMinPlot, grpMaxPlot, grpValue, grpInvalid)
                                 ChartHelpers.ValidateAxisValue(.Y, numScale, numMinPlot, numMaxPlot, yValue, valueInvalid)
                             End With
@@ -234,7 +234,7 @@ Namespace Charting
                                 ' The row is repeated F times. For example, F = 3 adds three
                                 ' identical points, and each one still stores F = 3 in its .F
                                 ' field.
-                                For rep = 1 To d.XYData(row).F
+                                For rep = 1 To plotIn.XYData(row).F
                                     count = count + 1
                                     If count > capacity Then
                                         capacity = capacity + 1000
@@ -245,39 +245,39 @@ Namespace Charting
                                         ReDim Preserve groups(capacity)
                                     End If
                                     yData(count) = yValue
-                                    groups(count) = d.XYData(row).Group
+                                    groups(count) = plotIn.XYData(row).Group
                                     With plotData(count)
                                         .X = grpValue
                                         .Y = yValue
-                                        .Group = d.XYData(row).Group
-                                        .Grp1 = d.XYData(row).Grp1
-                                        .Grp2 = d.XYData(row).Grp2
-                                        .F = d.XYData(row).F
-                                        .Text = d.XYData(row).Text
+                                        .Group = plotIn.XYData(row).Group
+                                        .Grp1 = plotIn.XYData(row).Grp1
+                                        .Grp2 = plotIn.XYData(row).Grp2
+                                        .F = plotIn.XYData(row).F
+                                        .Text = plotIn.XYData(row).Text
 
                                         ' Error deltas and bounds go through the same numeric-axis
                                         ' validation as Y, so they share its scale and plot
                                         ' limits. For other error input types, ErrY is left unset.
-                                        If d.SPL.ProcDataInputType = _ProcDataInputType.XYUserEr Then
-                                            Select Case d.SPL.YErrorInputType
+                                        If plotIn.SPL.ProcDataInputType = _ProcDataInputType.XYUserEr Then
+                                            Select Case plotIn.SPL.YErrorInputType
                                                 Case _UserErrorInputType.ConstantDelta
-                                                    ChartHelpers.ValidateAxisValue(d.XYData(row).ErrY.UserDelta, numScale, numMinPlot, numMaxPlot, errValue, valueInvalid)
+                                                    ChartHelpers.ValidateAxisValue(plotIn.XYData(row).ErrY.UserDelta, numScale, numMinPlot, numMaxPlot, errValue, valueInvalid)
                                                     .ErrY.UserDelta = errValue
 
                                                 Case _UserErrorInputType.UpperAndLowerBounds
-                                                    ChartHelpers.ValidateAxisValue(d.XYData(row).ErrY.UserUpperBound, numScale, numMinPlot, numMaxPlot, errValue, valueInvalid)
+                                                    ChartHelpers.ValidateAxisValue(plotIn.XYData(row).ErrY.UserUpperBound, numScale, numMinPlot, numMaxPlot, errValue, valueInvalid)
                                                     .ErrY.UserUpperBound = errValue
 
-                                                    ChartHelpers.ValidateAxisValue(d.XYData(row).ErrY.UserLowerBound, numScale, numMinPlot, numMaxPlot, errValue, valueInvalid)
+                                                    ChartHelpers.ValidateAxisValue(plotIn.XYData(row).ErrY.UserLowerBound, numScale, numMinPlot, numMaxPlot, errValue, valueInvalid)
                                                     .ErrY.UserLowerBound = errValue
 
                                             End Select
                                         End If
 
                                         'Set Group Linkages
-                                        e.BD.iGroup(.Grp1, .Grp2) = .Group
-                                        e.BD.iGrp1(.Group) = .Grp1
-                                        e.BD.iGrp2(.Group) = .Grp2
+                                        plot.BD.iGroup(.Grp1, .Grp2) = .Group
+                                        plot.BD.iGrp1(.Group) = .Grp1
+                                        plot.BD.iGrp2(.Group) = .Grp2
                                     End With
                                 Next rep
                                 'Set global minimum and maximums
@@ -291,7 +291,7 @@ Namespace Charting
                         End If
                     Next row
 
-                    e.PD.N = count
+                    plot.PD.N = count
 
                     ' Arrays are trimmed to the number of points actually stored. Index 0 stays
                     ' unused, as in every array here.
@@ -302,23 +302,23 @@ Namespace Charting
                     ReDim Preserve groups(count)
 
                     If findDataRange = True Then
-                        Call RescalePlotData(e.PD.N, dataMin, dataMax, e.Axis(e.Meta.LoNum), plotData, CType(d.SPL.ProcDataInputType, _ProcDataInputType))
+                        Call RescalePlotData(plot.PD.N, dataMin, dataMax, plot.Axis(plot.Meta.LoNum), plotData, CType(plotIn.SPL.ProcDataInputType, _ProcDataInputType))
                     End If
 
-                    If d.SPL.ProcDataInputType = _ProcDataInputType.XYUserEr Then
-                        Call PrepareUserErrorBars(CType(d.SPL.YErrorInputType, _UserErrorInputType), e, plotData, plotValues, upperValues, lowerValues, sortIndex, groupIndex, groupLabels, fiveNumSummaries)
-                        Call ExtendRangeForMeans(numMax, numMin, e, plotValues, upperValues, lowerValues, sortIndex)
+                    If plotIn.SPL.ProcDataInputType = _ProcDataInputType.XYUserEr Then
+                        Call PrepareUserErrorBars(CType(plotIn.SPL.YErrorInputType, _UserErrorInputType), plot, plotData, plotValues, upperValues, lowerValues, sortIndex, groupIndex, groupLabels, fiveNumSummaries)
+                        Call ExtendRangeForMeans(numMax, numMin, plot, plotValues, upperValues, lowerValues, sortIndex)
                     Else
-                        Call PrepareBoxPlotData(e, plotData, plotValues, sortIndex, groupIndex, groupLabels, densityTrace, densityPoints, fiveNumSummaries)
-                        Call ExtendRangeForOutliers(numMax, numMin, e, fiveNumSummaries, groupIndex, plotValues, sortIndex)
-                        Call ExtendRangeForErrorBars(numMax, numMin, e, plotValues, sortIndex)
-                        Call ExtendRangeForDotPlot(numMax, numMin, e, plotValues, sortIndex)
-                        Call ExtendRangeForHorizontal(numMax, numMin, e, plotValues, sortIndex)
-                        Call ExtendRangeForMedian(numMax, numMin, e, plotValues, sortIndex)
-                        Call ExtendRangeForMeanLine(numMax, numMin, e, plotValues, sortIndex)
+                        Call PrepareBoxPlotData(plot, plotData, plotValues, sortIndex, groupIndex, groupLabels, densityTrace, densityPoints, fiveNumSummaries)
+                        Call ExtendRangeForOutliers(numMax, numMin, plot, fiveNumSummaries, groupIndex, plotValues, sortIndex)
+                        Call ExtendRangeForErrorBars(numMax, numMin, plot, plotValues, sortIndex)
+                        Call ExtendRangeForDotPlot(numMax, numMin, plot, plotValues, sortIndex)
+                        Call ExtendRangeForHorizontal(numMax, numMin, plot, plotValues, sortIndex)
+                        Call ExtendRangeForMedian(numMax, numMin, plot, plotValues, sortIndex)
+                        Call ExtendRangeForMeanLine(numMax, numMin, plot, plotValues, sortIndex)
                         ' If no range extension moved a limit off its marker, it falls back to the
                         ' largest or smallest sorted plot value.
-                        If Math.Abs(numMax) = 1.7E+308 Then numMax = plotValues(sortIndex(e.PD.N))
+                        If Math.Abs(numMax) = 1.7E+308 Then numMax = plotValues(sortIndex(plot.PD.N))
                         If Math.Abs(numMin) = 1.7E+308 Then numMin = plotValues(sortIndex(1))
                     End If
 
@@ -332,15 +332,15 @@ Namespace Charting
                         numMax = yValue + 1.0
                     End If
 
-                    If e.HP.Active Then
-                        e.HP.NumUniques = 0
-                        AppHelpers.RankUniqueValues(count, yData, e.HP.NumUniques, uniqueValues)
+                    If plot.HP.Active Then
+                        plot.HP.NumUniques = 0
+                        AppHelpers.RankUniqueValues(count, yData, plot.HP.NumUniques, uniqueValues)
                         ' Unique values are copied only when they fit within MaxUniques. Otherwise
-                        ' e.HP.U keeps whatever it held before.
-                        If e.HP.NumUniques <= e.HP.MaxUniques Then
-                            ReDim e.HP.U(e.HP.NumUniques)
-                            For uniqueNum = 1 To e.HP.NumUniques
-                                e.HP.U(uniqueNum) = uniqueValues(uniqueNum)
+                        ' plot.HP.U keeps whatever it held before.
+                        If plot.HP.NumUniques <= plot.HP.MaxUniques Then
+                            ReDim plot.HP.U(plot.HP.NumUniques)
+                            For uniqueNum = 1 To plot.HP.NumUniques
+                                plot.HP.U(uniqueNum) = uniqueValues(uniqueNum)
                             Next uniqueNum
                         End If
                         ' sortedGroups lists each point's group in ascending y order, using the
@@ -351,16 +351,16 @@ Namespace Charting
                             sortedGroups(pointNum) = groups(sortOrder(pointNum))
                         Next pointNum
 
-                        e.HP.N = count
-                        e.HP.NumGroups = d.SPL.NumGroups
+                        plot.HP.N = count
+                        plot.HP.NumGroups = plotIn.SPL.NumGroups
                         ' AxisLoc is read here, before LayoutAxes runs further down, so these
                         ' bounds take the positions held at this point.
-                        e.HP.Bound1 = e.Meta.AxisLoc(0)
-                        e.HP.Bound2 = e.Meta.AxisLoc(1)
+                        plot.HP.Bound1 = plot.Meta.AxisLoc(0)
+                        plot.HP.Bound2 = plot.Meta.AxisLoc(1)
                     End If
 
                     'Set Groups
-                    Select Case e.NumFactors
+                    Select Case plot.NumFactors
                         Case 1
                             grpMin = grpMin - 1.0
                             grpMax = grpMax + 1.0
@@ -371,211 +371,211 @@ Namespace Charting
 
                     ' Both group axes share one data range, and both numeric axes share another,
                     ' so the paired axes always scale alike.
-                    e.Axis(e.Meta.HiGrp).Ref.DataMax = grpMax
-                    e.Axis(e.Meta.HiGrp).Ref.DataMin = grpMin
-                    e.Axis(e.Meta.LoGrp).Ref.DataMax = grpMax
-                    e.Axis(e.Meta.LoGrp).Ref.DataMin = grpMin
+                    plot.Axis(plot.Meta.HiGrp).Ref.DataMax = grpMax
+                    plot.Axis(plot.Meta.HiGrp).Ref.DataMin = grpMin
+                    plot.Axis(plot.Meta.LoGrp).Ref.DataMax = grpMax
+                    plot.Axis(plot.Meta.LoGrp).Ref.DataMin = grpMin
 
-                    e.Axis(e.Meta.LoNum).Ref.DataMax = numMax
-                    e.Axis(e.Meta.LoNum).Ref.DataMin = numMin
+                    plot.Axis(plot.Meta.LoNum).Ref.DataMax = numMax
+                    plot.Axis(plot.Meta.LoNum).Ref.DataMin = numMin
 
-                    e.Axis(e.Meta.HiNum).Ref.DataMax = numMax
-                    e.Axis(e.Meta.HiNum).Ref.DataMin = numMin
+                    plot.Axis(plot.Meta.HiNum).Ref.DataMax = numMax
+                    plot.Axis(plot.Meta.HiNum).Ref.DataMin = numMin
 
                     ' A cancellation here leaves the metafile without any drawing and the label
                     ' texts built below never reset.
-                    If g.CancellationPending = True Then
+                    If worker.CancellationPending = True Then
                         Exit Sub
                     End If
 
                     ReDim Preserve plotData(count)
                     'If Slide show is being used ALL grid settings that are striped in plot will be exluded EXCEPT for GridMinor.
                     'Grid Minor is used to draw the 0 and the 100 percent lines
-                    ChartAxisHelpers.DoubleLineAxisAdj(e.Axis(e.Meta.LoGrp).Line.Active, e.Axis(e.Meta.LoGrp).Ref.Active, e.Meta.ShowAxis(e.Meta.LoNum), e.Meta.ShowAxis(e.Meta.HiNum))
-                    ChartAxisHelpers.DoubleLineAxisAdj(e.Axis(e.Meta.LoNum).Line.Active, e.Axis(e.Meta.LoNum).Ref.Active, e.Meta.ShowAxis(e.Meta.LoGrp), e.Meta.ShowAxis(e.Meta.HiGrp))
+                    ChartAxisHelpers.DoubleLineAxisAdj(plot.Axis(plot.Meta.LoGrp).Line.Active, plot.Axis(plot.Meta.LoGrp).Ref.Active, plot.Meta.ShowAxis(plot.Meta.LoNum), plot.Meta.ShowAxis(plot.Meta.HiNum))
+                    ChartAxisHelpers.DoubleLineAxisAdj(plot.Axis(plot.Meta.LoNum).Line.Active, plot.Axis(plot.Meta.LoNum).Ref.Active, plot.Meta.ShowAxis(plot.Meta.LoGrp), plot.Meta.ShowAxis(plot.Meta.HiGrp))
 
-                    e.PD.LogScale(xIndex) = e.Axis(e.Meta.HiGrp).Scale
-                    e.PD.LogScale(yIndex) = e.Axis(e.Meta.LoNum).Scale
+                    plot.PD.LogScale(xIndex) = plot.Axis(plot.Meta.HiGrp).Scale
+                    plot.PD.LogScale(yIndex) = plot.Axis(plot.Meta.LoNum).Scale
 
                     'Set Groups
-                    AxisRangeCalculator.SetAxisRange(e.Axis(e.Meta.HiGrp), e.Axis(e.Meta.LoGrp), grpMin, grpMax)
+                    AxisRangeCalculator.SetAxisRange(plot.Axis(plot.Meta.HiGrp), plot.Axis(plot.Meta.LoGrp), grpMin, grpMax)
 
                     'Set Data
-                    AxisRangeCalculator.SetAxisRange(e.Axis(e.Meta.LoNum), e.Axis(e.Meta.HiNum), numMin, numMax)
+                    AxisRangeCalculator.SetAxisRange(plot.Axis(plot.Meta.LoNum), plot.Axis(plot.Meta.HiNum), numMin, numMax)
 
                     ' The hull groups are set from the numeric axes after their range has been
                     ' fixed above.
-                    If e.HP.Active Then
-                        HullPlotting.SetHPGroups(count, e.HP, e.Axis(e.Meta.HiNum), e.Axis(e.Meta.LoNum))
-                        HullPlotting.SetHPArrays(e.HP, yData, sortOrder, sortedGroups)
+                    If plot.HP.Active Then
+                        HullPlotting.SetHPGroups(count, plot.HP, plot.Axis(plot.Meta.HiNum), plot.Axis(plot.Meta.LoNum))
+                        HullPlotting.SetHPArrays(plot.HP, yData, sortOrder, sortedGroups)
                     End If
 
                     'If the graph is an error bar graph set up as group 3 variable
-                    If e.PlotType = BarChartRenderer.PlotKind.ContGroupOther Then
-                        BuildErrorBarLabel(CType(d.SPL.ProcDataInputType, _ProcDataInputType), CType(d.SPL.YErrorInputType, _UserErrorInputType), e.ErrBar, CType(d.SPL.GraphicsInitType, _GraphicsInitType), d.SPL.Labels)
+                    If plot.PlotType = BarChartRenderer.PlotKind.ContGroupOther Then
+                        BuildErrorBarLabel(CType(plotIn.SPL.ProcDataInputType, _ProcDataInputType), CType(plotIn.SPL.YErrorInputType, _UserErrorInputType), plot.ErrBar, CType(plotIn.SPL.GraphicsInitType, _GraphicsInitType), plotIn.SPL.Labels)
                     End If
 
                     'Labels and comments
-                    ChartHelpers.BuildLabelText(e.Axis(e.Meta.HiGrp).Label, d.SPL)
-                    ChartHelpers.BuildLabelText(e.Axis(e.Meta.LoGrp).Label, d.SPL)
-                    ChartHelpers.BuildLabelText(e.Axis(e.Meta.LoNum).Label, d.SPL)
-                    ChartHelpers.BuildLabelText(e.Axis(e.Meta.HiNum).Label, d.SPL)
+                    ChartHelpers.BuildLabelText(plot.Axis(plot.Meta.HiGrp).Label, plotIn.SPL)
+                    ChartHelpers.BuildLabelText(plot.Axis(plot.Meta.LoGrp).Label, plotIn.SPL)
+                    ChartHelpers.BuildLabelText(plot.Axis(plot.Meta.LoNum).Label, plotIn.SPL)
+                    ChartHelpers.BuildLabelText(plot.Axis(plot.Meta.HiNum).Label, plotIn.SPL)
 
-                    ChartHelpers.BuildLabelText(e.Labs.Title1(topSide), d.SPL)
-                    ChartHelpers.BuildLabelText(e.Labs.Title2(topSide), d.SPL)
-                    ChartHelpers.BuildLabelText(e.Labs.Title1(bottomSide), d.SPL)
-                    ChartHelpers.BuildLabelText(e.Labs.Title2(bottomSide), d.SPL)
-                    ChartHelpers.BuildLabelText(e.Labs.Title1(leftSide), d.SPL)
-                    ChartHelpers.BuildLabelText(e.Labs.Title2(leftSide), d.SPL)
-                    ChartHelpers.BuildLabelText(e.Labs.Title1(rightSide), d.SPL)
-                    ChartHelpers.BuildLabelText(e.Labs.Title2(rightSide), d.SPL)
+                    ChartHelpers.BuildLabelText(plot.Labs.Title1(topSide), plotIn.SPL)
+                    ChartHelpers.BuildLabelText(plot.Labs.Title2(topSide), plotIn.SPL)
+                    ChartHelpers.BuildLabelText(plot.Labs.Title1(bottomSide), plotIn.SPL)
+                    ChartHelpers.BuildLabelText(plot.Labs.Title2(bottomSide), plotIn.SPL)
+                    ChartHelpers.BuildLabelText(plot.Labs.Title1(leftSide), plotIn.SPL)
+                    ChartHelpers.BuildLabelText(plot.Labs.Title2(leftSide), plotIn.SPL)
+                    ChartHelpers.BuildLabelText(plot.Labs.Title1(rightSide), plotIn.SPL)
+                    ChartHelpers.BuildLabelText(plot.Labs.Title2(rightSide), plotIn.SPL)
 
-                    For commentNum = 1 To e.Labs.NumComments
-                        ChartHelpers.BuildLabelText(e.Labs.Comments(commentNum), d.SPL)
+                    For commentNum = 1 To plot.Labs.NumComments
+                        ChartHelpers.BuildLabelText(plot.Labs.Comments(commentNum), plotIn.SPL)
                     Next commentNum
 
-                    ChartHelpers.BuildLabelText(e.Legend.Label, d.SPL)
-                    ChartHelpers.BuildLabelText(e.Legend.Label2, d.SPL)
+                    ChartHelpers.BuildLabelText(plot.Legend.Label, plotIn.SPL)
+                    ChartHelpers.BuildLabelText(plot.Legend.Label2, plotIn.SPL)
 
-                    If g.CancellationPending = True Then Exit Sub
+                    If worker.CancellationPending = True Then Exit Sub
 
                     'Inserts axis bounds to proper boundaries
-                    ChartHelpers.ComputeAxisScale(e.Axis(e.Meta.LoNum))
-                    ChartHelpers.ComputeAxisScale(e.Axis(e.Meta.HiNum))
+                    ChartHelpers.ComputeAxisScale(plot.Axis(plot.Meta.LoNum))
+                    ChartHelpers.ComputeAxisScale(plot.Axis(plot.Meta.HiNum))
 
                     'Finds the maximum text width for the Legend File
-                    ComputeAxisScale(e.NumFactors, e.Axis(e.Meta.HiGrp), d.SPL, ghPlot, False)
-                    ComputeAxisScale(e.NumFactors, e.Axis(e.Meta.LoGrp), d.SPL, ghPlot, False)
+                    ComputeAxisScale(plot.NumFactors, plot.Axis(plot.Meta.HiGrp), plotIn.SPL, ghPlot, False)
+                    ComputeAxisScale(plot.NumFactors, plot.Axis(plot.Meta.LoGrp), plotIn.SPL, ghPlot, False)
                     ' Limits are read only after the scaling calls above have set Minimum and
                     ' Maximum. x follows the high group axis, y follows the low numeric axis, and
                     ' the box x limits follow the low group axis.
-                    e.Meta.Max(xIndex) = e.Axis(e.Meta.HiGrp).Ref.Maximum
-                    e.Meta.Min(xIndex) = e.Axis(e.Meta.HiGrp).Ref.Minimum
-                    e.Meta.Max(yIndex) = e.Axis(e.Meta.LoNum).Ref.Maximum
-                    e.Meta.Min(yIndex) = e.Axis(e.Meta.LoNum).Ref.Minimum
-                    e.Box.YMin = e.Axis(e.Meta.LoNum).Ref.Minimum
-                    e.Box.YMax = e.Axis(e.Meta.LoNum).Ref.Maximum
-                    e.Box.XMin = e.Axis(e.Meta.LoGrp).Ref.Minimum
-                    e.Box.XMax = e.Axis(e.Meta.LoGrp).Ref.Maximum
+                    plot.Meta.Max(xIndex) = plot.Axis(plot.Meta.HiGrp).Ref.Maximum
+                    plot.Meta.Min(xIndex) = plot.Axis(plot.Meta.HiGrp).Ref.Minimum
+                    plot.Meta.Max(yIndex) = plot.Axis(plot.Meta.LoNum).Ref.Maximum
+                    plot.Meta.Min(yIndex) = plot.Axis(plot.Meta.LoNum).Ref.Minimum
+                    plot.Box.YMin = plot.Axis(plot.Meta.LoNum).Ref.Minimum
+                    plot.Box.YMax = plot.Axis(plot.Meta.LoNum).Ref.Maximum
+                    plot.Box.XMin = plot.Axis(plot.Meta.LoGrp).Ref.Minimum
+                    plot.Box.XMax = plot.Axis(plot.Meta.LoGrp).Ref.Maximum
 
-                    LineRenderer.FindAxisOrigin(e.Axis(e.Meta.LoNum), ghPlot, 0.0)
-                    LineRenderer.FindAxisOrigin(e.Axis(e.Meta.HiNum), ghPlot, 0.0)
-                    LineRenderer.FindAxisOrigin(e.Axis(e.Meta.LoGrp), ghPlot, 0.0)
-                    LineRenderer.FindAxisOrigin(e.Axis(e.Meta.HiGrp), ghPlot, 0.0)
+                    LineRenderer.FindAxisOrigin(plot.Axis(plot.Meta.LoNum), ghPlot, 0.0)
+                    LineRenderer.FindAxisOrigin(plot.Axis(plot.Meta.HiNum), ghPlot, 0.0)
+                    LineRenderer.FindAxisOrigin(plot.Axis(plot.Meta.LoGrp), ghPlot, 0.0)
+                    LineRenderer.FindAxisOrigin(plot.Axis(plot.Meta.HiGrp), ghPlot, 0.0)
 
-                    AxisRangeCalculator.InitExtraLines(e.NumExtraLines, e.ExtraLines, e.ExtraLineAddEnds, e.GridLine1(0), e.GridLine2(0), e.GridLine1(1), e.GridLine2(1))
+                    AxisRangeCalculator.InitExtraLines(plot.NumExtraLines, plot.ExtraLines, plot.ExtraLineAddEnds, plot.GridLine1(0), plot.GridLine2(0), plot.GridLine1(1), plot.GridLine2(1))
 
                     showLines = False
 
                     ' Legend group rows are capped at ReportSettings.ncLegendByNum. One factor
                     ' counts first-factor groups; two factors count second-factor groups.
-                    If e.NumFactors = 1 Then
-                        numLegendGroups = MathHelper.MinNum(e.BD.NumGrp1s, ReportSettings.ncLegendByNum)
+                    If plot.NumFactors = 1 Then
+                        numLegendGroups = MathHelper.MinNum(plot.BD.NumGrp1s, ReportSettings.ncLegendByNum)
                         For groupNum = 1 To numLegendGroups
-                            e.Legend.GLab(groupNum).ShowGroup = True
+                            plot.Legend.GLab(groupNum).ShowGroup = True
                         Next groupNum
                         ' A line section appears in the legend only when a connecting-line option
                         ' is on and its TLab entry is shown. One factor uses entries 1 to 4
                         ' (between lines and means). Two factors use 1 to 3 for between, 4 to 6
                         ' for within, and 7 to 8 for means.
-                        If e.Box.Side(0).ShowConnectBetween And e.Legend.TLab(1).Show Then showLines = True
-                        If e.Box.ShowConnectBetween50 And e.Legend.TLab(2).Show Then showLines = True
-                        If e.Box.Side(1).ShowConnectBetween And e.Legend.TLab(3).Show Then showLines = True
-                        If e.Box.ShowConnectBetweenMeans And e.Legend.TLab(4).Show Then showLines = True
+                        If plot.Box.Side(0).ShowConnectBetween And plot.Legend.TLab(1).Show Then showLines = True
+                        If plot.Box.ShowConnectBetween50 And plot.Legend.TLab(2).Show Then showLines = True
+                        If plot.Box.Side(1).ShowConnectBetween And plot.Legend.TLab(3).Show Then showLines = True
+                        If plot.Box.ShowConnectBetweenMeans And plot.Legend.TLab(4).Show Then showLines = True
 
                         ' With one factor, the percentile form with an active box-plot legend
                         ' always gets a line section.
-                        If e.Formtype = _FormType.PercentileFrm1 AndAlso e.LegendBP.Active = _ActiveType.Active Then showLines = True
-                        LegendLayout.UpdateLegendVisibility(e.BD.NumGrp1s, showLines, e.Legend)
+                        If plot.Formtype = _FormType.PercentileFrm1 AndAlso plot.LegendBP.Active = _ActiveType.Active Then showLines = True
+                        LegendLayout.UpdateLegendVisibility(plot.BD.NumGrp1s, showLines, plot.Legend)
 
                     Else
-                        numLegendGroups = MathHelper.MinNum(e.BD.NumGrp2s, ReportSettings.ncLegendByNum)
+                        numLegendGroups = MathHelper.MinNum(plot.BD.NumGrp2s, ReportSettings.ncLegendByNum)
                         For groupNum = 1 To numLegendGroups
-                            e.Legend.GLab(groupNum).ShowGroup = True
+                            plot.Legend.GLab(groupNum).ShowGroup = True
                         Next groupNum
-                        If e.Box.Side(0).ShowConnectBetween And e.Legend.TLab(1).Show Then showLines = True
-                        If e.Box.ShowConnectBetween50 And e.Legend.TLab(2).Show Then showLines = True
-                        If e.Box.Side(1).ShowConnectBetween And e.Legend.TLab(3).Show Then showLines = True
+                        If plot.Box.Side(0).ShowConnectBetween And plot.Legend.TLab(1).Show Then showLines = True
+                        If plot.Box.ShowConnectBetween50 And plot.Legend.TLab(2).Show Then showLines = True
+                        If plot.Box.Side(1).ShowConnectBetween And plot.Legend.TLab(3).Show Then showLines = True
 
-                        If e.Box.Side(0).ShowConnectWithin And e.Legend.TLab(4).Show Then showLines = True
-                        If e.Box.ShowConnectWithin50 And e.Legend.TLab(5).Show Then showLines = True
-                        If e.Box.Side(1).ShowConnectWithin And e.Legend.TLab(6).Show Then showLines = True
+                        If plot.Box.Side(0).ShowConnectWithin And plot.Legend.TLab(4).Show Then showLines = True
+                        If plot.Box.ShowConnectWithin50 And plot.Legend.TLab(5).Show Then showLines = True
+                        If plot.Box.Side(1).ShowConnectWithin And plot.Legend.TLab(6).Show Then showLines = True
 
-                        If e.Box.ShowConnectBetweenMeans And e.Legend.TLab(7).Show Then showLines = True
-                        If e.Box.ShowConnectWithinMeans And e.Legend.TLab(8).Show Then showLines = True
+                        If plot.Box.ShowConnectBetweenMeans And plot.Legend.TLab(7).Show Then showLines = True
+                        If plot.Box.ShowConnectWithinMeans And plot.Legend.TLab(8).Show Then showLines = True
 
-                        LegendLayout.UpdateLegendVisibility(e.BD.NumGrp2s, showLines, e.Legend)
+                        LegendLayout.UpdateLegendVisibility(plot.BD.NumGrp2s, showLines, plot.Legend)
                     End If
 
                     'Sets the legend size for setting the data width and data height
-                    LegendLayout.LayoutLegendSections(1, e.Legend, ghPlot)
+                    LegendLayout.LayoutLegendSections(1, plot.Legend, ghPlot)
                     ' The Entry array is resized from the NumEntries left by the first pass, with
                     ' ten spare slots, before the second pass. ReDim without Preserve discards any
                     ' entries from the first pass.
-                    RenderLegend(1, e, ghPlot)
-                    ReDim e.Legend.Entry(e.Legend.NumEntries + 10)
-                    RenderLegend(2, e, ghPlot)
+                    RenderLegend(1, plot, ghPlot)
+                    ReDim plot.Legend.Entry(plot.Legend.NumEntries + 10)
+                    RenderLegend(2, plot, ghPlot)
 
                     'Set the width of the data portion of the page
-                    LegendLayout.ArrangeLegend(e.PD.DataWidth, e.PD.DataHeight, e.Legend)
+                    LegendLayout.ArrangeLegend(plot.PD.DataWidth, plot.PD.DataHeight, plot.Legend)
 
-                    If g.CancellationPending = True Then Exit Sub
+                    If worker.CancellationPending = True Then Exit Sub
 
                     'Computes the page layout
-                    LayoutAxes(e, ghPlot)
+                    LayoutAxes(plot, ghPlot)
 
                     'Draw the background fill
-                    If e.PD.ShowBackgroundFill Then
-                        LineRenderer.FillLegendArea(e.PD.BackgroundTransparency, e.PD.BackgroundFill, 0, e.Meta.RightEdge, 0, e.Meta.Bottom, ghPlot)
+                    If plot.PD.ShowBackgroundFill Then
+                        LineRenderer.FillLegendArea(plot.PD.BackgroundTransparency, plot.PD.BackgroundFill, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, ghPlot)
                     End If
                     'Draw the background frame
-                    If e.PD.ShowBackgroundFrame Then
-                        LineRenderer.DrawLegendFrame(e.PD.BackgroundFrame, 0, e.Meta.RightEdge, 0, e.Meta.Bottom, ghPlot)
+                    If plot.PD.ShowBackgroundFrame Then
+                        LineRenderer.DrawLegendFrame(plot.PD.BackgroundFrame, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, ghPlot)
                     End If
 
                     'Compute the interior frame
-                    interiorX1 = e.Meta.AxisLoc(leftSide) - e.Meta.iExtend(leftSide)
-                    interiorX2 = e.Meta.AxisLoc(rightSide) + e.Meta.iExtend(rightSide)
-                    interiorY1 = e.Meta.AxisLoc(topSide) - e.Meta.iExtend(topSide)
-                    interiorY2 = e.Meta.AxisLoc(bottomSide) + e.Meta.iExtend(bottomSide)
+                    interiorX1 = plot.Meta.AxisLoc(leftSide) - plot.Meta.iExtend(leftSide)
+                    interiorX2 = plot.Meta.AxisLoc(rightSide) + plot.Meta.iExtend(rightSide)
+                    interiorY1 = plot.Meta.AxisLoc(topSide) - plot.Meta.iExtend(topSide)
+                    interiorY2 = plot.Meta.AxisLoc(bottomSide) + plot.Meta.iExtend(bottomSide)
 
                     'Draw the interior fill
-                    If e.PD.ShowInteriorFill Then
-                        LineRenderer.FillLegendArea(e.PD.InteriorTransparency, e.PD.InteriorFill, interiorX1, interiorX2, interiorY1, interiorY2, ghPlot)
+                    If plot.PD.ShowInteriorFill Then
+                        LineRenderer.FillLegendArea(plot.PD.InteriorTransparency, plot.PD.InteriorFill, interiorX1, interiorX2, interiorY1, interiorY2, ghPlot)
                     End If
 
                     'Set the intercepts and slopes of both scales
-                    AxisGeometry.ComputeSlopeIntercept(e.Meta.Min(yIndex), e.Meta.Max(yIndex), MathHelper.QCShowNum(e.Meta.AxisLoc(e.Meta.LoGrp), 0.0), MathHelper.QCShowNum(e.Meta.AxisLoc(e.Meta.HiGrp), 0.0), e.Meta.Intercept(yIndex), e.Meta.Slope(yIndex))
-                    AxisGeometry.ComputeSlopeIntercept(e.Meta.Min(xIndex), e.Meta.Max(xIndex), MathHelper.QCShowNum(e.Meta.AxisLoc(e.Meta.LoNum), 0.0), MathHelper.QCShowNum(e.Meta.AxisLoc(e.Meta.HiNum), 0.0), e.Meta.Intercept(xIndex), e.Meta.Slope(xIndex))
+                    AxisGeometry.ComputeSlopeIntercept(plot.Meta.Min(yIndex), plot.Meta.Max(yIndex), MathHelper.QCShowNum(plot.Meta.AxisLoc(plot.Meta.LoGrp), 0.0), MathHelper.QCShowNum(plot.Meta.AxisLoc(plot.Meta.HiGrp), 0.0), plot.Meta.Intercept(yIndex), plot.Meta.Slope(yIndex))
+                    AxisGeometry.ComputeSlopeIntercept(plot.Meta.Min(xIndex), plot.Meta.Max(xIndex), MathHelper.QCShowNum(plot.Meta.AxisLoc(plot.Meta.LoNum), 0.0), MathHelper.QCShowNum(plot.Meta.AxisLoc(plot.Meta.HiNum), 0.0), plot.Meta.Intercept(xIndex), plot.Meta.Slope(xIndex))
 
                     ' The group axes take the xIndex slope and intercept, and the numeric axes
                     ' take the yIndex ones, matching the Min/Max pairs copied from those axes
                     ' above.
-                    e.Axis(e.Meta.LoGrp).Intercept = e.Meta.Intercept(xIndex)
-                    e.Axis(e.Meta.LoGrp).Slope = e.Meta.Slope(xIndex)
+                    plot.Axis(plot.Meta.LoGrp).Intercept = plot.Meta.Intercept(xIndex)
+                    plot.Axis(plot.Meta.LoGrp).Slope = plot.Meta.Slope(xIndex)
 
-                    e.Axis(e.Meta.HiGrp).Intercept = e.Meta.Intercept(xIndex)
-                    e.Axis(e.Meta.HiGrp).Slope = e.Meta.Slope(xIndex)
+                    plot.Axis(plot.Meta.HiGrp).Intercept = plot.Meta.Intercept(xIndex)
+                    plot.Axis(plot.Meta.HiGrp).Slope = plot.Meta.Slope(xIndex)
 
-                    e.Axis(e.Meta.LoNum).Intercept = e.Meta.Intercept(yIndex)
-                    e.Axis(e.Meta.LoNum).Slope = e.Meta.Slope(yIndex)
+                    plot.Axis(plot.Meta.LoNum).Intercept = plot.Meta.Intercept(yIndex)
+                    plot.Axis(plot.Meta.LoNum).Slope = plot.Meta.Slope(yIndex)
 
-                    e.Axis(e.Meta.HiNum).Intercept = e.Meta.Intercept(yIndex)
-                    e.Axis(e.Meta.HiNum).Slope = e.Meta.Slope(yIndex)
+                    plot.Axis(plot.Meta.HiNum).Intercept = plot.Meta.Intercept(yIndex)
+                    plot.Axis(plot.Meta.HiNum).Slope = plot.Meta.Slope(yIndex)
 
-                    If g.CancellationPending = True Then Exit Sub
+                    If worker.CancellationPending = True Then Exit Sub
 
                     ' Axis lines are drawn once with order -1 before the ordered drawing loop.
-                    LineRenderer.DrawAxisPart(-1, e.Axis(e.Meta.LoVert), e.Meta, ghPlot)
-                    LineRenderer.DrawAxisPart(-1, e.Axis(e.Meta.HiVert), e.Meta, ghPlot)
-                    LineRenderer.DrawAxisPart(-1, e.Axis(e.Meta.HiHort), e.Meta, ghPlot)
-                    LineRenderer.DrawAxisPart(-1, e.Axis(e.Meta.LoHort), e.Meta, ghPlot)
+                    LineRenderer.DrawAxisPart(-1, plot.Axis(plot.Meta.LoVert), plot.Meta, ghPlot)
+                    LineRenderer.DrawAxisPart(-1, plot.Axis(plot.Meta.HiVert), plot.Meta, ghPlot)
+                    LineRenderer.DrawAxisPart(-1, plot.Axis(plot.Meta.HiHort), plot.Meta, ghPlot)
+                    LineRenderer.DrawAxisPart(-1, plot.Axis(plot.Meta.LoHort), plot.Meta, ghPlot)
 
                     'Set the curve points boxplot curves if there are any.  Final points for plotting
-                    Call ComputeDensities(e, plotData, plotValues, sortIndex, groupIndex, densityTrace, densityPoints, fiveNumSummaries)
+                    Call ComputeDensities(plot, plotData, plotValues, sortIndex, groupIndex, densityTrace, densityPoints, fiveNumSummaries)
 
                     'Select which plots to draw
-                    Call AssignObjectOrder(e)
+                    Call AssignObjectOrder(plot)
 
                     'Draws all plots in proper order
                     Call AxisRangeCalculator.SetXY(0, xyCount, xyArray)
@@ -583,52 +583,52 @@ Namespace Charting
                     ' Items are painted in SubOrder sequence, from 0 to NumOrderDisplayed
                     ' inclusive, so later items cover earlier ones. Cancellation is checked before
                     ' each item.
-                    For orderNum = 0 To e.NumOrderDisplayed
+                    For orderNum = 0 To plot.NumOrderDisplayed
 
-                        If g.CancellationPending = True Then Exit Sub
-                        plotOrder = e.SubOrder(orderNum)
+                        If worker.CancellationPending = True Then Exit Sub
+                        plotOrder = plot.SubOrder(orderNum)
                         Select Case plotOrder
                             Case _POrder.Titles
                                 'Draw the graphs titles.
                                 'Draw Title1 for the first factor category class
-                                ChartHelpers.PlaceTitle(e.Meta.AxisLoc(leftSide), e.Meta.AxisLoc(rightSide), e.Meta.iPlot(leftSide), e.Meta.iPlot(rightSide), e.Meta.Title1(topSide), topSide, e.Labs.Title1(topSide), ghPlot)
+                                ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(leftSide), plot.Meta.AxisLoc(rightSide), plot.Meta.iPlot(leftSide), plot.Meta.iPlot(rightSide), plot.Meta.Title1(topSide), topSide, plot.Labs.Title1(topSide), ghPlot)
                                 'Draw Title2 for the first factor category class
-                                ChartHelpers.PlaceTitle(e.Meta.AxisLoc(leftSide), e.Meta.AxisLoc(rightSide), e.Meta.iPlot(leftSide), e.Meta.iPlot(rightSide), e.Meta.Title2(topSide), topSide, e.Labs.Title2(topSide), ghPlot)
+                                ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(leftSide), plot.Meta.AxisLoc(rightSide), plot.Meta.iPlot(leftSide), plot.Meta.iPlot(rightSide), plot.Meta.Title2(topSide), topSide, plot.Labs.Title2(topSide), ghPlot)
                                 'Draw Title1 for the second factor category class
-                                ChartHelpers.PlaceTitle(e.Meta.AxisLoc(leftSide), e.Meta.AxisLoc(rightSide), e.Meta.iPlot(leftSide), e.Meta.iPlot(rightSide), e.Meta.Title1(bottomSide), bottomSide, e.Labs.Title1(bottomSide), ghPlot)
+                                ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(leftSide), plot.Meta.AxisLoc(rightSide), plot.Meta.iPlot(leftSide), plot.Meta.iPlot(rightSide), plot.Meta.Title1(bottomSide), bottomSide, plot.Labs.Title1(bottomSide), ghPlot)
                                 'Draw Title2 for the second factor category class
-                                ChartHelpers.PlaceTitle(e.Meta.AxisLoc(leftSide), e.Meta.AxisLoc(rightSide), e.Meta.iPlot(leftSide), e.Meta.iPlot(rightSide), e.Meta.Title2(bottomSide), bottomSide, e.Labs.Title2(bottomSide), ghPlot)
+                                ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(leftSide), plot.Meta.AxisLoc(rightSide), plot.Meta.iPlot(leftSide), plot.Meta.iPlot(rightSide), plot.Meta.Title2(bottomSide), bottomSide, plot.Labs.Title2(bottomSide), ghPlot)
                                 'Draw Title1 for the Vertical Categorical
-                                ChartHelpers.DrawTitle(e.Meta.Title1(leftSide), e.Meta.AxisLoc(topSide), e.Meta.AxisLoc(bottomSide), leftSide, e.Labs.Title1(leftSide), ghPlot)
+                                ChartHelpers.DrawTitle(plot.Meta.Title1(leftSide), plot.Meta.AxisLoc(topSide), plot.Meta.AxisLoc(bottomSide), leftSide, plot.Labs.Title1(leftSide), ghPlot)
                                 'Draw Title2 for the Vertical Categorical
-                                ChartHelpers.DrawTitle(e.Meta.Title2(leftSide), e.Meta.AxisLoc(topSide), e.Meta.AxisLoc(bottomSide), leftSide, e.Labs.Title2(leftSide), ghPlot)
+                                ChartHelpers.DrawTitle(plot.Meta.Title2(leftSide), plot.Meta.AxisLoc(topSide), plot.Meta.AxisLoc(bottomSide), leftSide, plot.Labs.Title2(leftSide), ghPlot)
                                 'Draw Title1 for the Horizontal Categorical
-                                ChartHelpers.DrawTitle(e.Meta.Title1(rightSide), e.Meta.AxisLoc(topSide), e.Meta.AxisLoc(bottomSide), rightSide, e.Labs.Title1(rightSide), ghPlot)
+                                ChartHelpers.DrawTitle(plot.Meta.Title1(rightSide), plot.Meta.AxisLoc(topSide), plot.Meta.AxisLoc(bottomSide), rightSide, plot.Labs.Title1(rightSide), ghPlot)
                                 'Draw Title2 for the Horizontal Categorical
-                                ChartHelpers.DrawTitle(e.Meta.Title2(rightSide), e.Meta.AxisLoc(topSide), e.Meta.AxisLoc(bottomSide), rightSide, e.Labs.Title2(rightSide), ghPlot)
+                                ChartHelpers.DrawTitle(plot.Meta.Title2(rightSide), plot.Meta.AxisLoc(topSide), plot.Meta.AxisLoc(bottomSide), rightSide, plot.Labs.Title2(rightSide), ghPlot)
                             Case _POrder.Labels
                                 'Draw Vertical and Horizontal Numerical and Categorical labels
-                                ChartHelpers.PlaceTitle(e.Meta.AxisLoc(leftSide), e.Meta.AxisLoc(rightSide), e.Meta.AxisLoc(leftSide), e.Meta.AxisLoc(rightSide), e.Meta.AxisLabelLoc(topSide), e.Meta.HiHort, e.Axis(e.Meta.HiHort).Label, ghPlot)
-                                ChartHelpers.PlaceTitle(e.Meta.AxisLoc(leftSide), e.Meta.AxisLoc(rightSide), e.Meta.AxisLoc(leftSide), e.Meta.AxisLoc(rightSide), e.Meta.AxisLabelLoc(bottomSide), e.Meta.LoHort, e.Axis(e.Meta.LoHort).Label, ghPlot)
-                                ChartHelpers.DrawTitle(e.Meta.AxisLabelLoc(leftSide), e.Meta.AxisLoc(topSide), e.Meta.AxisLoc(bottomSide), e.Meta.LoVert, e.Axis(e.Meta.LoVert).Label, ghPlot)
-                                ChartHelpers.DrawTitle(e.Meta.AxisLabelLoc(rightSide), e.Meta.AxisLoc(topSide), e.Meta.AxisLoc(bottomSide), e.Meta.HiVert, e.Axis(e.Meta.HiVert).Label, ghPlot)
+                                ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(leftSide), plot.Meta.AxisLoc(rightSide), plot.Meta.AxisLoc(leftSide), plot.Meta.AxisLoc(rightSide), plot.Meta.AxisLabelLoc(topSide), plot.Meta.HiHort, plot.Axis(plot.Meta.HiHort).Label, ghPlot)
+                                ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(leftSide), plot.Meta.AxisLoc(rightSide), plot.Meta.AxisLoc(leftSide), plot.Meta.AxisLoc(rightSide), plot.Meta.AxisLabelLoc(bottomSide), plot.Meta.LoHort, plot.Axis(plot.Meta.LoHort).Label, ghPlot)
+                                ChartHelpers.DrawTitle(plot.Meta.AxisLabelLoc(leftSide), plot.Meta.AxisLoc(topSide), plot.Meta.AxisLoc(bottomSide), plot.Meta.LoVert, plot.Axis(plot.Meta.LoVert).Label, ghPlot)
+                                ChartHelpers.DrawTitle(plot.Meta.AxisLabelLoc(rightSide), plot.Meta.AxisLoc(topSide), plot.Meta.AxisLoc(bottomSide), plot.Meta.HiVert, plot.Axis(plot.Meta.HiVert).Label, ghPlot)
                             Case _POrder.GridLinesHMajor
                                 'Draws the Horizontal line from the Horizontal categorical axis if needed
                                 drawHoriz = False
                                 ' Only one horizontal grid is drawn. The high axis wins, and the
                                 ' low axis is used only when the high one has neither major nor
                                 ' minor grid active.
-                                If e.Axis(e.Meta.HiHort).GridMajor.Active Then drawHoriz = True
-                                If e.Axis(e.Meta.HiHort).GridMinor.Active Then drawHoriz = True
-                                If drawHoriz Then Call LineRenderer.DrawAxisPart(_POrder.GridLinesHMajor, e.Axis(e.Meta.HiHort), e.Meta, ghPlot)
+                                If plot.Axis(plot.Meta.HiHort).GridMajor.Active Then drawHoriz = True
+                                If plot.Axis(plot.Meta.HiHort).GridMinor.Active Then drawHoriz = True
+                                If drawHoriz Then Call LineRenderer.DrawAxisPart(_POrder.GridLinesHMajor, plot.Axis(plot.Meta.HiHort), plot.Meta, ghPlot)
 
                                 If drawHoriz = False Then
-                                    If e.Axis(e.Meta.LoHort).GridMajor.Active Then drawHoriz = True
-                                    If e.Axis(e.Meta.LoHort).GridMinor.Active Then drawHoriz = True
-                                    If drawHoriz Then Call LineRenderer.DrawAxisPart(_POrder.GridLinesHMajor, e.Axis(e.Meta.LoHort), e.Meta, ghPlot)
+                                    If plot.Axis(plot.Meta.LoHort).GridMajor.Active Then drawHoriz = True
+                                    If plot.Axis(plot.Meta.LoHort).GridMinor.Active Then drawHoriz = True
+                                    If drawHoriz Then Call LineRenderer.DrawAxisPart(_POrder.GridLinesHMajor, plot.Axis(plot.Meta.LoHort), plot.Meta, ghPlot)
                                 End If
                                 'Draws Extra lines that are on the X data
-                                Call LineRenderer.DrawRotatedExtraLines(0, e.Meta, e.NumExtraLines, e.ExtraLines, e.ExtraLineAddEnds, e.Axis(e.Meta.LoVert), e.Axis(e.Meta.HiHort), ghPlot)
+                                Call LineRenderer.DrawRotatedExtraLines(0, plot.Meta, plot.NumExtraLines, plot.ExtraLines, plot.ExtraLineAddEnds, plot.Axis(plot.Meta.LoVert), plot.Axis(plot.Meta.HiHort), ghPlot)
                             Case _POrder.GridLinesNMajor
                                 'Set up grid lines for the Numerical Axes
                                 'Sets the vertical axis on the left is used as a default
@@ -636,117 +636,117 @@ Namespace Charting
                                 drawVert = False
                                 ' Likewise only one vertical grid is drawn, with the low vertical
                                 ' axis taking priority over the high one.
-                                If e.Axis(e.Meta.LoVert).GridMajor.Active Then drawVert = True
-                                If e.Axis(e.Meta.LoVert).GridMinor.Active Then drawVert = True
-                                If drawVert Then Call LineRenderer.DrawAxisPart(_POrder.GridLinesNMajor, e.Axis(e.Meta.LoVert), e.Meta, ghPlot)
+                                If plot.Axis(plot.Meta.LoVert).GridMajor.Active Then drawVert = True
+                                If plot.Axis(plot.Meta.LoVert).GridMinor.Active Then drawVert = True
+                                If drawVert Then Call LineRenderer.DrawAxisPart(_POrder.GridLinesNMajor, plot.Axis(plot.Meta.LoVert), plot.Meta, ghPlot)
 
                                 If drawVert = False Then
-                                    If e.Axis(e.Meta.HiVert).GridMajor.Active Then drawVert = True
-                                    If e.Axis(e.Meta.HiVert).GridMinor.Active Then drawVert = True
-                                    If drawVert Then Call LineRenderer.DrawAxisPart(_POrder.GridLinesNMajor, e.Axis(e.Meta.HiVert), e.Meta, ghPlot)
+                                    If plot.Axis(plot.Meta.HiVert).GridMajor.Active Then drawVert = True
+                                    If plot.Axis(plot.Meta.HiVert).GridMinor.Active Then drawVert = True
+                                    If drawVert Then Call LineRenderer.DrawAxisPart(_POrder.GridLinesNMajor, plot.Axis(plot.Meta.HiVert), plot.Meta, ghPlot)
                                 End If
                                 'Draws Extra lines that are on the Y data
-                                Call LineRenderer.DrawRotatedExtraLines(1, e.Meta, e.NumExtraLines, e.ExtraLines, e.ExtraLineAddEnds, e.Axis(e.Meta.LoVert), e.Axis(e.Meta.HiHort), ghPlot)
+                                Call LineRenderer.DrawRotatedExtraLines(1, plot.Meta, plot.NumExtraLines, plot.ExtraLines, plot.ExtraLineAddEnds, plot.Axis(plot.Meta.LoVert), plot.Axis(plot.Meta.HiHort), ghPlot)
                             Case _POrder.NumAxisHMajor
                                 'Draws the 0% and 100% on the Horizontal Categorical axis
-                                If e.Axis(e.Meta.HiHort).Line.Active = _ActiveType.Active Then Call LineRenderer.DrawAxisPart(_POrder.NumAxisHMajor, e.Axis(e.Meta.HiHort), e.Meta, ghPlot)
-                                If e.Axis(e.Meta.LoHort).Line.Active = _ActiveType.Active Then Call LineRenderer.DrawAxisPart(_POrder.NumAxisHMajor, e.Axis(e.Meta.LoHort), e.Meta, ghPlot)
+                                If plot.Axis(plot.Meta.HiHort).Line.Active = _ActiveType.Active Then Call LineRenderer.DrawAxisPart(_POrder.NumAxisHMajor, plot.Axis(plot.Meta.HiHort), plot.Meta, ghPlot)
+                                If plot.Axis(plot.Meta.LoHort).Line.Active = _ActiveType.Active Then Call LineRenderer.DrawAxisPart(_POrder.NumAxisHMajor, plot.Axis(plot.Meta.LoHort), plot.Meta, ghPlot)
                             Case _POrder.NumAxisNMajor
                                 'Draws the 0% and 100% on the Vertical Numerical Axis
-                                If e.Axis(e.Meta.HiHort).Ref.Active Then AxisGeometry.DrawTickLabels(e.Axis(e.Meta.HiHort), ghPlot)
-                                If e.Axis(e.Meta.LoHort).Ref.Active Then AxisGeometry.DrawTickLabels(e.Axis(e.Meta.LoHort), ghPlot)
+                                If plot.Axis(plot.Meta.HiHort).Ref.Active Then AxisGeometry.DrawTickLabels(plot.Axis(plot.Meta.HiHort), ghPlot)
+                                If plot.Axis(plot.Meta.LoHort).Ref.Active Then AxisGeometry.DrawTickLabels(plot.Axis(plot.Meta.LoHort), ghPlot)
                             Case _POrder.AxisTickMajorH
                                 'Draws the vertical tics on top and bottom or the horizontal axes.
                                 drawHTicks = False
                                 'Top
-                                If e.Axis(e.Meta.HiHort).TickMajor.Active Then drawHTicks = True
-                                If e.Axis(e.Meta.HiHort).TickMinor.Active Then drawHTicks = True
+                                If plot.Axis(plot.Meta.HiHort).TickMajor.Active Then drawHTicks = True
+                                If plot.Axis(plot.Meta.HiHort).TickMinor.Active Then drawHTicks = True
                                 If drawHTicks Then
-                                    Call LineRenderer.DrawAxisPart(_POrder.AxisTickMajorH, e.Axis(e.Meta.HiHort), e.Meta, ghPlot)
+                                    Call LineRenderer.DrawAxisPart(_POrder.AxisTickMajorH, plot.Axis(plot.Meta.HiHort), plot.Meta, ghPlot)
                                 End If
 
                                 drawHTicks = False
 
                                 'Bottom
-                                If e.Axis(e.Meta.LoHort).TickMajor.Active Then drawHTicks = True
-                                If e.Axis(e.Meta.LoHort).TickMinor.Active Then drawHTicks = True
+                                If plot.Axis(plot.Meta.LoHort).TickMajor.Active Then drawHTicks = True
+                                If plot.Axis(plot.Meta.LoHort).TickMinor.Active Then drawHTicks = True
 
-                                Call LineRenderer.DrawAxisPart(_POrder.AxisTickMajorH, e.Axis(e.Meta.LoHort), e.Meta, ghPlot)
+                                Call LineRenderer.DrawAxisPart(_POrder.AxisTickMajorH, plot.Axis(plot.Meta.LoHort), plot.Meta, ghPlot)
                             Case _POrder.NumAxisHNumAxisN
                                 'Draws the vertical axis lines
-                                If e.Axis(e.Meta.LoVert).Line.Active = _ActiveType.Active Then Call LineRenderer.DrawAxisPart(_POrder.NumAxisHNumAxisN, e.Axis(e.Meta.LoVert), e.Meta, ghPlot)
-                                If e.Axis(e.Meta.HiVert).Line.Active = _ActiveType.Active Then Call LineRenderer.DrawAxisPart(_POrder.NumAxisHNumAxisN, e.Axis(e.Meta.HiVert), e.Meta, ghPlot)
+                                If plot.Axis(plot.Meta.LoVert).Line.Active = _ActiveType.Active Then Call LineRenderer.DrawAxisPart(_POrder.NumAxisHNumAxisN, plot.Axis(plot.Meta.LoVert), plot.Meta, ghPlot)
+                                If plot.Axis(plot.Meta.HiVert).Line.Active = _ActiveType.Active Then Call LineRenderer.DrawAxisPart(_POrder.NumAxisHNumAxisN, plot.Axis(plot.Meta.HiVert), plot.Meta, ghPlot)
                             Case _POrder.AxisHRef
-                                If e.Axis(e.Meta.LoVert).Ref.Active Then AxisGeometry.DrawTickLabels(e.Axis(e.Meta.LoVert), ghPlot)
-                                If e.Axis(e.Meta.HiVert).Ref.Active Then AxisGeometry.DrawTickLabels(e.Axis(e.Meta.HiVert), ghPlot)
+                                If plot.Axis(plot.Meta.LoVert).Ref.Active Then AxisGeometry.DrawTickLabels(plot.Axis(plot.Meta.LoVert), ghPlot)
+                                If plot.Axis(plot.Meta.HiVert).Ref.Active Then AxisGeometry.DrawTickLabels(plot.Axis(plot.Meta.HiVert), ghPlot)
                             Case _POrder.AxisTickMajorN
                                 'Draws the tics on the left and right or the vertical axes.
                                 drawVTicks = False
                                 'Right
-                                If e.Axis(e.Meta.LoVert).TickMajor.Active Then drawVTicks = True
-                                If e.Axis(e.Meta.LoVert).TickMinor.Active Then drawVTicks = True
+                                If plot.Axis(plot.Meta.LoVert).TickMajor.Active Then drawVTicks = True
+                                If plot.Axis(plot.Meta.LoVert).TickMinor.Active Then drawVTicks = True
                                 If drawVTicks Then
-                                    Call LineRenderer.DrawAxisPart(_POrder.AxisTickMajorN, e.Axis(e.Meta.LoVert), e.Meta, ghPlot)
+                                    Call LineRenderer.DrawAxisPart(_POrder.AxisTickMajorN, plot.Axis(plot.Meta.LoVert), plot.Meta, ghPlot)
                                 End If
                                 drawVTicks = False
                                 'Left
-                                If e.Axis(e.Meta.HiVert).TickMajor.Active Then drawVTicks = True
-                                If e.Axis(e.Meta.HiVert).TickMinor.Active Then drawVTicks = True
+                                If plot.Axis(plot.Meta.HiVert).TickMajor.Active Then drawVTicks = True
+                                If plot.Axis(plot.Meta.HiVert).TickMinor.Active Then drawVTicks = True
                                 If drawVTicks Then
-                                    Call LineRenderer.DrawAxisPart(_POrder.AxisTickMajorN, e.Axis(e.Meta.HiVert), e.Meta, ghPlot)
+                                    Call LineRenderer.DrawAxisPart(_POrder.AxisTickMajorN, plot.Axis(plot.Meta.HiVert), plot.Meta, ghPlot)
                                 End If
                             Case _POrder.Curve
-                                Call DrawCurvePartsBP(_POrder.Curve, e, plotValues, sortIndex, groupIndex, groupLabels, densityTrace, densityPoints, fiveNumSummaries, ghPlot)
+                                Call DrawCurvePartsBP(_POrder.Curve, plot, plotValues, sortIndex, groupIndex, groupLabels, densityTrace, densityPoints, fiveNumSummaries, ghPlot)
                             Case _POrder.Bands
-                                Call DrawCurvePartsBP(_POrder.Bands, e, plotValues, sortIndex, groupIndex, groupLabels, densityTrace, densityPoints, fiveNumSummaries, ghPlot)
+                                Call DrawCurvePartsBP(_POrder.Bands, plot, plotValues, sortIndex, groupIndex, groupLabels, densityTrace, densityPoints, fiveNumSummaries, ghPlot)
                             Case _POrder.Histo
-                                Call DrawCurvePartsBP(_POrder.Histo, e, plotValues, sortIndex, groupIndex, groupLabels, densityTrace, densityPoints, fiveNumSummaries, ghPlot)
+                                Call DrawCurvePartsBP(_POrder.Histo, plot, plotValues, sortIndex, groupIndex, groupLabels, densityTrace, densityPoints, fiveNumSummaries, ghPlot)
                             Case _POrder.Median
-                                Call DrawCurvePartsBP(_POrder.Median, e, plotValues, sortIndex, groupIndex, groupLabels, densityTrace, densityPoints, fiveNumSummaries, ghPlot)
+                                Call DrawCurvePartsBP(_POrder.Median, plot, plotValues, sortIndex, groupIndex, groupLabels, densityTrace, densityPoints, fiveNumSummaries, ghPlot)
                             Case _POrder.Means
-                                Call DrawCurvePartsBP(_POrder.Means, e, plotValues, sortIndex, groupIndex, groupLabels, densityTrace, densityPoints, fiveNumSummaries, ghPlot)
+                                Call DrawCurvePartsBP(_POrder.Means, plot, plotValues, sortIndex, groupIndex, groupLabels, densityTrace, densityPoints, fiveNumSummaries, ghPlot)
                             Case _POrder.Lines
                                 ' Connecting lines are drawn if any one of the eight between,
                                 ' within, 50% or mean options is on.
                                 drawLines = 0
-                                If e.Box.Side(0).ShowConnectWithin Then drawLines = 1
-                                If e.Box.Side(1).ShowConnectWithin Then drawLines = 1
-                                If e.Box.Side(0).ShowConnectBetween Then drawLines = 1
-                                If e.Box.Side(1).ShowConnectBetween Then drawLines = 1
-                                If e.Box.ShowConnectBetween50 Then drawLines = 1
-                                If e.Box.ShowConnectWithin50 Then drawLines = 1
-                                If e.Box.ShowConnectBetweenMeans Then drawLines = 1
-                                If e.Box.ShowConnectWithinMeans Then drawLines = 1
+                                If plot.Box.Side(0).ShowConnectWithin Then drawLines = 1
+                                If plot.Box.Side(1).ShowConnectWithin Then drawLines = 1
+                                If plot.Box.Side(0).ShowConnectBetween Then drawLines = 1
+                                If plot.Box.Side(1).ShowConnectBetween Then drawLines = 1
+                                If plot.Box.ShowConnectBetween50 Then drawLines = 1
+                                If plot.Box.ShowConnectWithin50 Then drawLines = 1
+                                If plot.Box.ShowConnectBetweenMeans Then drawLines = 1
+                                If plot.Box.ShowConnectWithinMeans Then drawLines = 1
 
-                                If drawLines Then Call DrawCurvePartsBP(_POrder.Lines, e, plotValues, sortIndex, groupIndex, groupLabels, densityTrace, densityPoints, fiveNumSummaries, ghPlot)
+                                If drawLines Then Call DrawCurvePartsBP(_POrder.Lines, plot, plotValues, sortIndex, groupIndex, groupLabels, densityTrace, densityPoints, fiveNumSummaries, ghPlot)
                             Case _POrder.Ext
                                 ' Extensions are drawn when either side's box extension or the
                                 ' median extension is on.
-                                If e.Box.Side(0).ShowBoxExtensions Or e.Box.Side(1).ShowBoxExtensions Or e.Box.ShowMedianExtension Then
-                                    Call DrawCurvePartsBP(_POrder.Ext, e, plotValues, sortIndex, groupIndex, groupLabels, densityTrace, densityPoints, fiveNumSummaries, ghPlot)
+                                If plot.Box.Side(0).ShowBoxExtensions Or plot.Box.Side(1).ShowBoxExtensions Or plot.Box.ShowMedianExtension Then
+                                    Call DrawCurvePartsBP(_POrder.Ext, plot, plotValues, sortIndex, groupIndex, groupLabels, densityTrace, densityPoints, fiveNumSummaries, ghPlot)
                                 End If
                             Case _POrder.DotPlot
-                                If e.Box.ShowDotPlot Then
-                                    Call DrawCurvePartsBP(_POrder.DotPlot, e, plotValues, sortIndex, groupIndex, groupLabels, densityTrace, densityPoints, fiveNumSummaries, ghPlot)
+                                If plot.Box.ShowDotPlot Then
+                                    Call DrawCurvePartsBP(_POrder.DotPlot, plot, plotValues, sortIndex, groupIndex, groupLabels, densityTrace, densityPoints, fiveNumSummaries, ghPlot)
                                 End If
                             Case _POrder.Extra
                                 'Draws the permanant lines on top of the plot
-                                If e.NumLines > 0 Then
-                                    LineRenderer.DrawActiveLines(e.Meta.Rotated, e.NumLines, e.Line, e.Meta, e.Axis(e.Meta.LoVert), e.Axis(e.Meta.HiHort), ghPlot)
+                                If plot.NumLines > 0 Then
+                                    LineRenderer.DrawActiveLines(plot.Meta.Rotated, plot.NumLines, plot.Line, plot.Meta, plot.Axis(plot.Meta.LoVert), plot.Axis(plot.Meta.HiHort), ghPlot)
                                 End If
                             Case _POrder.ExtraSym
                                 'Draws permanant symbols on the plot
-                                If e.ExtraSymbols.NumRefs > 0 Then DrawExtraSymbols(e, ghPlot)
+                                If plot.ExtraSymbols.NumRefs > 0 Then DrawExtraSymbols(plot, ghPlot)
                             Case _POrder.Text
                                 'Draw the comments on top of the plot
-                                For drawCommentNum = 1 To e.Labs.NumComments
+                                For drawCommentNum = 1 To plot.Labs.NumComments
                                     ' Comments are placed with the low vertical and low horizontal
                                     ' axes, whereas the extra lines and symbols above use the high
                                     ' horizontal axis.
-                                    LineRenderer.DrawValueLabel(e.Meta.Rotated, e.Labs.Comments(drawCommentNum), e.Axis(e.Meta.LoVert), e.Axis(e.Meta.LoHort), e.Meta, ghPlot)
+                                    LineRenderer.DrawValueLabel(plot.Meta.Rotated, plot.Labs.Comments(drawCommentNum), plot.Axis(plot.Meta.LoVert), plot.Axis(plot.Meta.LoHort), plot.Meta, ghPlot)
                                 Next drawCommentNum
                             Case _POrder.Legend
-                                If e.Legend.ShowLegend Then Call DrawLegend(e, ghPlot)
+                                If plot.Legend.ShowLegend Then Call DrawLegend(plot, ghPlot)
                         End Select
                     Next orderNum
 
@@ -754,26 +754,26 @@ Namespace Charting
             End Using
             'Resets everything after all the homework is done
 
-            ChartHelpers.ClearLabelText(e.Axis(e.Meta.HiGrp).Label)
-            ChartHelpers.ClearLabelText(e.Axis(e.Meta.LoGrp).Label)
-            ChartHelpers.ClearLabelText(e.Axis(e.Meta.LoNum).Label)
-            ChartHelpers.ClearLabelText(e.Axis(e.Meta.HiNum).Label)
+            ChartHelpers.ClearLabelText(plot.Axis(plot.Meta.HiGrp).Label)
+            ChartHelpers.ClearLabelText(plot.Axis(plot.Meta.LoGrp).Label)
+            ChartHelpers.ClearLabelText(plot.Axis(plot.Meta.LoNum).Label)
+            ChartHelpers.ClearLabelText(plot.Axis(plot.Meta.HiNum).Label)
 
-            ChartHelpers.ClearLabelText(e.Labs.Title1(topSide))
-            ChartHelpers.ClearLabelText(e.Labs.Title2(topSide))
-            ChartHelpers.ClearLabelText(e.Labs.Title1(bottomSide))
-            ChartHelpers.ClearLabelText(e.Labs.Title2(bottomSide))
-            ChartHelpers.ClearLabelText(e.Labs.Title1(leftSide))
-            ChartHelpers.ClearLabelText(e.Labs.Title2(leftSide))
-            ChartHelpers.ClearLabelText(e.Labs.Title1(rightSide))
-            ChartHelpers.ClearLabelText(e.Labs.Title2(rightSide))
+            ChartHelpers.ClearLabelText(plot.Labs.Title1(topSide))
+            ChartHelpers.ClearLabelText(plot.Labs.Title2(topSide))
+            ChartHelpers.ClearLabelText(plot.Labs.Title1(bottomSide))
+            ChartHelpers.ClearLabelText(plot.Labs.Title2(bottomSide))
+            ChartHelpers.ClearLabelText(plot.Labs.Title1(leftSide))
+            ChartHelpers.ClearLabelText(plot.Labs.Title2(leftSide))
+            ChartHelpers.ClearLabelText(plot.Labs.Title1(rightSide))
+            ChartHelpers.ClearLabelText(plot.Labs.Title2(rightSide))
 
-            For resetCommentNum = 1 To e.Labs.NumComments
-                ChartHelpers.ClearLabelText(e.Labs.Comments(resetCommentNum))
+            For resetCommentNum = 1 To plot.Labs.NumComments
+                ChartHelpers.ClearLabelText(plot.Labs.Comments(resetCommentNum))
             Next resetCommentNum
 
-            ChartHelpers.ClearLabelText(e.Legend.Label)
-            ChartHelpers.ClearLabelText(e.Legend.Label2)
+            ChartHelpers.ClearLabelText(plot.Legend.Label)
+            ChartHelpers.ClearLabelText(plot.Legend.Label2)
         End Sub
     End Module
 End Namespace
