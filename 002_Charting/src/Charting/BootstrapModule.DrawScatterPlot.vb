@@ -1,36 +1,36 @@
 Namespace Charting
 Partial Module BootstrapModule
     ''' <summary>
-    ''' Builds all series from d and draws them into the metafile named by d.SPL.MetaFileName.
-    ''' Results and layout are kept in e, and g is polled so the work can stop between stages. X
+    ''' Builds all series from plotIn and draws them into the metafile named by plotIn.SPL.MetaFileName.
+    ''' Results and layout are kept in plot, and worker is polled so the work can stop between stages. X
     ''' uses axes 2 and 3, and Y uses axes 0 and 1.
     ''' </summary>
-    Public Sub DrawScatterPlot(ByRef d As ChartStructures.ScatterPlotInType, ByRef e As ChartStructures.ScatterPlotType, ByRef g As System.ComponentModel.BackgroundWorker)
+    Public Sub DrawScatterPlot(ByRef plotIn As ChartStructures.ScatterPlotInType, ByRef plot As ChartStructures.ScatterPlotType, ByRef worker As System.ComponentModel.BackgroundWorker)
         '   Layout Plot
-        e.Meta.SetOrientation(e.PlotData.Orientation)
+        plot.Meta.SetOrientation(plot.PlotData.Orientation)
 
-        e.PlotData.Initialize()
-        e.PlotSubType = d.SPL.PlotSubType
+        plot.PlotData.Initialize()
+        plot.PlotSubType = plotIn.SPL.PlotSubType
         '--------------------------------
-        Select Case (d.SPL.ShowAlpha)
+        Select Case (plotIn.SPL.ShowAlpha)
             ' ShowAlpha 0 makes PAR take the no-intercept choice from the input value. ShowAlpha 1
-            ' makes it use e.NoIntercept. Any other value leaves both flags unchanged.
+            ' makes it use plot.NoIntercept. Any other value leaves both flags unchanged.
             Case 0
-                e.AlphaFlag = 1
-                e.NoIntFlag = 1
+                plot.AlphaFlag = 1
+                plot.NoIntFlag = 1
             Case 1
-                e.AlphaFlag = 0
-                e.NoIntFlag = 0
+                plot.AlphaFlag = 0
+                plot.NoIntFlag = 0
         End Select
-        e.Alpha_In = d.SPL.Alpha
-        e.InputNoIntercept = d.SPL.NoInt
+        plot.Alpha_In = plotIn.SPL.Alpha
+        plot.InputNoIntercept = plotIn.SPL.NoInt
         '--------------------------------
-        If (FileHelpers.FileExists(d.SPL.MetaFileName) <> 0) Then
-            FileHelpers.DeleteFile(d.SPL.MetaFileName)
+        If (FileHelpers.FileExists(plotIn.SPL.MetaFileName) <> 0) Then
+            FileHelpers.DeleteFile(plotIn.SPL.MetaFileName)
         End If
-        e.MFName = d.SPL.MetaFileName
+        plot.MFName = plotIn.SPL.MetaFileName
 
-        Using mf As System.Drawing.Imaging.Metafile = AxisRangeCalculator.CreateMetafile(e.MFName)
+        Using mf As System.Drawing.Imaging.Metafile = AxisRangeCalculator.CreateMetafile(plot.MFName)
             ' If the metafile cannot be created, the method ends without drawing, and the label
             ' cleanup is also skipped.
             If (IsNothing(mf)) Then
@@ -42,21 +42,21 @@ Partial Module BootstrapModule
                 gr.TextRenderingHint = CType(ReportSettings.TextRenderingHintValue, System.Drawing.Text.TextRenderingHint)
 
                 '   Default Value Initialization (Labels)
-                LineRenderer.InitAxisLabels(e.Axis, d.SPL.Labels)
+                LineRenderer.InitAxisLabels(plot.Axis, plotIn.SPL.Labels)
                 ' The secondary X and Y axes (2 and 3) take their settings from axes 0 and 1
                 ' before any axis is initialized, so InitAxis works on the copied settings.
-                AxisRangeCalculator.LinkAxes(e.Axis(2), e.Axis(0))
-                AxisRangeCalculator.LinkAxes(e.Axis(3), e.Axis(1))
+                AxisRangeCalculator.LinkAxes(plot.Axis(2), plot.Axis(0))
+                AxisRangeCalculator.LinkAxes(plot.Axis(3), plot.Axis(1))
                 '----------------------------
-                ChartAxisHelpers.InitAxis(2, e.Axis(2))
-                ChartAxisHelpers.InitAxis(3, e.Axis(3))
-                ChartAxisHelpers.InitAxis(0, e.Axis(0))
-                ChartAxisHelpers.InitAxis(1, e.Axis(1))
+                ChartAxisHelpers.InitAxis(2, plot.Axis(2))
+                ChartAxisHelpers.InitAxis(3, plot.Axis(3))
+                ChartAxisHelpers.InitAxis(0, plot.Axis(0))
+                ChartAxisHelpers.InitAxis(1, plot.Axis(1))
 
                 '------------------------------------------------------------------------
                 '   Initialize Data Arrays
                 '------------------------------------------------------------------------
-                e.PlotData.NumGroups = d.SPL.NumGroups
+                plot.PlotData.NumGroups = plotIn.SPL.NumGroups
 
                 ' X and Yest keep the last parsed row's values after the loop, and the empty-data
                 ' fallback uses them.
@@ -106,37 +106,37 @@ Partial Module BootstrapModule
 
                 ' The legend shows at most MaxLegendGroups groups. Example: limit 10 with 14
                 ' groups shows entries 1 to 10, and entry 10 gets the extra text appended.
-                Dim MaxNumGroupsReformatted As Integer = MathHelper.MinInt(ReportSettings.MaxLegendGroups, e.PlotData.NumGroups)
+                Dim MaxNumGroupsReformatted As Integer = MathHelper.MinInt(ReportSettings.MaxLegendGroups, plot.PlotData.NumGroups)
 
                 ' Groups are 1-based. Element 0 is left unused.
-                ReDim e.GroupCount(e.PlotData.NumGroups)
+                ReDim plot.GroupCount(plot.PlotData.NumGroups)
 
                 '------------------------------------------------------------------------
                 '   Number of Points in each Group
                 '------------------------------------------------------------------------
-                For Group = 1 To e.PlotData.NumGroups
+                For Group = 1 To plot.PlotData.NumGroups
                     ' Init type 1 gives every group the same count. Otherwise RoutineSet 0 uses
                     ' each group's observations, and other sets use the shared row count. Any
                     ' other RoutineSet leaves the count at 0, and the group's lines are skipped.
-                    If (d.SPL.GraphicsInitType = 1) Then
-                        e.GroupCount(Group) = e.DataLimits.NumPointsPerGroup
+                    If (plotIn.SPL.GraphicsInitType = 1) Then
+                        plot.GroupCount(Group) = plot.DataLimits.NumPointsPerGroup
                     Else
-                        Select Case (d.SPL.CF.FPT.RoutineSet)
+                        Select Case (plotIn.SPL.CF.FPT.RoutineSet)
                             Case 0
-                                e.GroupCount(Group) = d.SPL.CG(Group).NumObs
+                                plot.GroupCount(Group) = plotIn.SPL.CG(Group).NumObs
                             Case 2
-                                e.GroupCount(Group) = d.SPL.CF.FPT.NumRows
+                                plot.GroupCount(Group) = plotIn.SPL.CF.FPT.NumRows
                             Case 1
-                                e.GroupCount(Group) = d.SPL.CF.FPT.NumRows
+                                plot.GroupCount(Group) = plotIn.SPL.CF.FPT.NumRows
                             Case 3
-                                e.GroupCount(Group) = d.SPL.CF.FPT.NumRows
+                                plot.GroupCount(Group) = plotIn.SPL.CF.FPT.NumRows
                         End Select
                     End If
                 Next Group
 
                 ' PAR is 1-based per group and accumulates weighted sums for the simple fit and
                 ' the mean lines.
-                ReDim PAR(e.PlotData.NumGroups)
+                ReDim PAR(plot.PlotData.NumGroups)
                 Counter.N = 0
 
                 '=================================================================
@@ -145,25 +145,25 @@ Partial Module BootstrapModule
                 FILLFLAG = False
                 ' Active flags are Integers combined bitwise with Or. Any nonzero member turns the
                 ' flag on.
-                If (((e.RegLine.Active Or e.RegFill.Active) <> 0)) Then FILLFLAG = True
-                If (e.ResidLine.Active <> 0) Then FILLFLAG = True
-                If ((d.SPL.CF.FPT.NoCI = 0) AndAlso ((e.ConfidenceIndividual.Active Or e.CLIndFill.Active) <> 0)) Then FILLFLAG = True
+                If (((plot.RegLine.Active Or plot.RegFill.Active) <> 0)) Then FILLFLAG = True
+                If (plot.ResidLine.Active <> 0) Then FILLFLAG = True
+                If ((plotIn.SPL.CF.FPT.NoCI = 0) AndAlso ((plot.ConfidenceIndividual.Active Or plot.CLIndFill.Active) <> 0)) Then FILLFLAG = True
 
                 For Group = 1 To MaxNumGroupsReformatted
-                    e.Symbols.Group(Group).Text = d.SPL.GroupName(Group)
-                    If (e.PlotData.NumGroups > ReportSettings.MaxLegendGroups) Then
-                        If (Group = ReportSettings.MaxLegendGroups) Then e.Symbols.Group(Group).Text = (e.Symbols.Group(Group).Text & StringTable2.GetText(181242))
+                    plot.Symbols.Group(Group).Text = plotIn.SPL.GroupName(Group)
+                    If (plot.PlotData.NumGroups > ReportSettings.MaxLegendGroups) Then
+                        If (Group = ReportSettings.MaxLegendGroups) Then plot.Symbols.Group(Group).Text = (plot.Symbols.Group(Group).Text & StringTable2.GetText(181242))
                     End If
                 Next Group
 
                 '---------------------------------------------------------------
 
-                For Group = 1 To e.PlotData.NumGroups
+                For Group = 1 To plot.PlotData.NumGroups
                     With PAR(Group)
-                        If (e.NoIntFlag = 0) Then
-                            .ModelType = e.NoIntercept
+                        If (plot.NoIntFlag = 0) Then
+                            .ModelType = plot.NoIntercept
                         Else
-                            .ModelType = e.InputNoIntercept
+                            .ModelType = plot.InputNoIntercept
                         End If
                         .SumFreq = 0.0#
                         .SumWeights = 0.0#
@@ -190,70 +190,70 @@ Partial Module BootstrapModule
                 ' lines take the next numbers in order. Example: with only loess and
                 ' connect-points active, Loess gets 3 and ConnLine gets 4.
                 RL.NumSeries = RL.NumSeries + 1
-                e.RegLine.ID = RL.NumSeries
-                e.RegFill.ID = RL.NumSeries
+                plot.RegLine.ID = RL.NumSeries
+                plot.RegFill.ID = RL.NumSeries
                 RL.NumSeries = RL.NumSeries + 1
-                e.ConfidenceIndividual.ID = RL.NumSeries
-                e.CLIndFill.ID = RL.NumSeries
+                plot.ConfidenceIndividual.ID = RL.NumSeries
+                plot.CLIndFill.ID = RL.NumSeries
                 ' An inactive optional line keeps its old ID, but every later use is guarded by
                 ' the same Active test that assigns it here.
-                If ((e.Spline.Active Or e.SplineFill.Active) <> 0) Then
+                If ((plot.Spline.Active Or plot.SplineFill.Active) <> 0) Then
                     RL.NumSeries = RL.NumSeries + 1
-                    e.Spline.ID = RL.NumSeries
+                    plot.Spline.ID = RL.NumSeries
                 End If
-                If ((e.Loess.Active Or e.LoessFill.Active) <> 0) Then
+                If ((plot.Loess.Active Or plot.LoessFill.Active) <> 0) Then
                     RL.NumSeries = RL.NumSeries + 1
-                    e.Loess.ID = RL.NumSeries
+                    plot.Loess.ID = RL.NumSeries
                 End If
-                If (e.ResidLine.Active <> 0) Then
+                If (plot.ResidLine.Active <> 0) Then
                     RL.NumSeries = RL.NumSeries + 1
-                    e.ResidLine.ID = RL.NumSeries
+                    plot.ResidLine.ID = RL.NumSeries
                 End If
-                If ((e.ConnLine.Active Or e.ConnFill.Active) <> 0) Then
+                If ((plot.ConnLine.Active Or plot.ConnFill.Active) <> 0) Then
                     RL.NumSeries = RL.NumSeries + 1
-                    e.ConnLine.ID = RL.NumSeries
+                    plot.ConnLine.ID = RL.NumSeries
                 End If
                 ReDim RL.Series(RL.NumSeries)
 
                 ' Only loess and spline need the frequency-expanded copy of the points.
                 ExpandFlag = False
-                If ((e.Loess.Active Or e.LoessFill.Active) <> 0) Then ExpandFlag = True
-                If ((e.Spline.Active Or e.SplineFill.Active) <> 0) Then ExpandFlag = True
+                If ((plot.Loess.Active Or plot.LoessFill.Active) <> 0) Then ExpandFlag = True
+                If ((plot.Spline.Active Or plot.SplineFill.Active) <> 0) Then ExpandFlag = True
 
                 ReDim RLFP.Series(0)
-                ReDim RLFP.Series(0).Groups(e.PlotData.NumGroups)
-                ReDim XMaxGroup(e.PlotData.NumGroups)
-                ReDim XMinGroup(e.PlotData.NumGroups)
+                ReDim RLFP.Series(0).Groups(plot.PlotData.NumGroups)
+                ReDim XMaxGroup(plot.PlotData.NumGroups)
+                ReDim XMinGroup(plot.PlotData.NumGroups)
 
                 '------------------------------------------------------------------------
                 '   Initialize Group Data
                 '------------------------------------------------------------------------
                 For K = 0 To RL.NumSeries
-                    RL.Series(K).NumGroups = e.PlotData.NumGroups
-                    ReDim RL.Series(K).Groups(e.PlotData.NumGroups)
+                    RL.Series(K).NumGroups = plot.PlotData.NumGroups
+                    ReDim RL.Series(K).Groups(plot.PlotData.NumGroups)
                     If (K = 0) Then
-                        For Group = 1 To e.PlotData.NumGroups
+                        For Group = 1 To plot.PlotData.NumGroups
                             ' These extremes start at opposite limits, so the first kept point
                             ' replaces both.
                             XMaxGroup(Group) = -1.0E+308
                             XMinGroup(Group) = 1.0E+308
                             With RL.Series(0).Groups(Group)
                                 .validRowsCount = 0
-                                ReDim .obsIndex(d.SPL.NumRows)
-                                ReDim .predictedSums(d.SPL.NumRows)
-                                ReDim .YValues(d.SPL.NumRows)
-                                ReDim .Y2Values(d.SPL.NumRows)
+                                ReDim .obsIndex(plotIn.SPL.NumRows)
+                                ReDim .predictedSums(plotIn.SPL.NumRows)
+                                ReDim .YValues(plotIn.SPL.NumRows)
+                                ReDim .Y2Values(plotIn.SPL.NumRows)
 
-                                If (d.SPL.RadiusVar > 0) Then
-                                    ReDim .ZValues(d.SPL.NumRows)
+                                If (plotIn.SPL.RadiusVar > 0) Then
+                                    ReDim .ZValues(plotIn.SPL.NumRows)
                                 End If
 
-                                If (d.SPL.DataLabelVar > 0) Then
-                                    ReDim .Labels(d.SPL.NumRows)
+                                If (plotIn.SPL.DataLabelVar > 0) Then
+                                    ReDim .Labels(plotIn.SPL.NumRows)
                                 End If
 
-                                ReDim .Weights(d.SPL.NumRows)
-                                ReDim .Frequencies(d.SPL.NumRows)
+                                ReDim .Weights(plotIn.SPL.NumRows)
+                                ReDim .Frequencies(plotIn.SPL.NumRows)
 
                                 .LowIndex = 0
                                 .HighIndex = 0
@@ -270,14 +270,14 @@ Partial Module BootstrapModule
                 SumWFreq = 0.0#
 
                 ' Sized for every row and trimmed to NumValid before drawing.
-                ReDim PlotArray(d.SPL.NumRows)
+                ReDim PlotArray(plotIn.SPL.NumRows)
 
-                XScale = e.Axis(2).Scale
-                YScale = e.Axis(0).Scale
-                XMinPlot = e.Axis(3).Ref.MinPlot
-                YMinPlot = e.Axis(0).Ref.MinPlot
-                XMaxPlot = e.Axis(3).Ref.MaxPlot
-                YMaxPlot = e.Axis(0).Ref.MaxPlot
+                XScale = plot.Axis(2).Scale
+                YScale = plot.Axis(0).Scale
+                XMinPlot = plot.Axis(3).Ref.MinPlot
+                YMinPlot = plot.Axis(0).Ref.MinPlot
+                XMaxPlot = plot.Axis(3).Ref.MaxPlot
+                YMaxPlot = plot.Axis(0).Ref.MaxPlot
 
                 XMin = 1.0E+308
                 XMax = -1.0E+308
@@ -285,14 +285,14 @@ Partial Module BootstrapModule
                 YMin = 1.0E+308
                 YMax = -1.0E+308
 
-                e.PlotData.ZMin = 1.0E+308
-                e.PlotData.ZMax = -1.0E+308
+                plot.PlotData.ZMin = 1.0E+308
+                plot.PlotData.ZMax = -1.0E+308
 
                 ' Rows are 1-based.
-                For I = 1 To d.SPL.NumRows
+                For I = 1 To plotIn.SPL.NumRows
 
                     '   Added DataLabels and Radius Variables
-                    With d.XYData(I)
+                    With plotIn.XYData(I)
                         Call ChartHelpers.ParseValue(.X, XScale, X, FIXP)
                         Call ChartHelpers.ParseValue(.Y, YScale, Yest, YestFIXP)
 
@@ -305,7 +305,7 @@ Partial Module BootstrapModule
                         If (Amount < 0.0#) Then Amount = 0.0#
                         TWwF = Amount * Weight
 
-                        If (d.SPL.RadiusVar > 0) Then
+                        If (plotIn.SPL.RadiusVar > 0) Then
                             ZZ = CDbl(.Z)
                         Else
                             ' -1.7E+308 marks a missing Z. Such points are left out of ZMin/ZMax
@@ -313,7 +313,7 @@ Partial Module BootstrapModule
                             ZZ = -1.7E+308
                         End If
 
-                        If (d.SPL.DataLabelVar > 0) Then
+                        If (plotIn.SPL.DataLabelVar > 0) Then
                             GValue = .Text
                         Else
                             GValue = ""
@@ -335,15 +335,15 @@ Partial Module BootstrapModule
                             .W = Weight
                             .Z = ZZ
                             ' The label is copied only when a label variable is set.
-                            If (d.SPL.DataLabelVar > 0) Then .Text = GValue
+                            If (plotIn.SPL.DataLabelVar > 0) Then .Text = GValue
 
-                            .XScaled = AxisRangeCalculator.TransformValue(.X, e.Axis(2).Scale, e.Axis(2).LogBaseId)
-                            .YScaled = AxisRangeCalculator.TransformValue(.Y, e.Axis(0).Scale, e.Axis(0).LogBaseId)
+                            .XScaled = AxisRangeCalculator.TransformValue(.X, plot.Axis(2).Scale, plot.Axis(2).LogBaseId)
+                            .YScaled = AxisRangeCalculator.TransformValue(.Y, plot.Axis(0).Scale, plot.Axis(0).LogBaseId)
 
                             XScaled = .XScaled
                             YScaled = .YScaled
 
-                            .Group = d.XYData(I).Group
+                            .Group = plotIn.XYData(I).Group
 
                             ' A scaled value equal to -1.7E+308 is treated as the missing marker.
                             ' Such a point still counts in NumValid and in the raw X/Y extremes
@@ -367,15 +367,15 @@ Partial Module BootstrapModule
                                     If (.predictedSums(.validRowsCount) > XMaxGroup(PtGroup)) Then XMaxGroup(PtGroup) = .predictedSums(.validRowsCount)
                                     If (.predictedSums(.validRowsCount) < XMinGroup(PtGroup)) Then XMinGroup(PtGroup) = .predictedSums(.validRowsCount)
 
-                                    If (d.SPL.RadiusVar > 0) Then
+                                    If (plotIn.SPL.RadiusVar > 0) Then
                                         .ZValues(.validRowsCount) = ZZ
                                         If (Not (ZZ = -1.7E+308)) Then
-                                            If (ZZ > e.PlotData.ZMax) Then e.PlotData.ZMax = ZZ
-                                            If (ZZ < e.PlotData.ZMin) Then e.PlotData.ZMin = ZZ
+                                            If (ZZ > plot.PlotData.ZMax) Then plot.PlotData.ZMax = ZZ
+                                            If (ZZ < plot.PlotData.ZMin) Then plot.PlotData.ZMin = ZZ
                                         End If
                                     End If
 
-                                    If (d.SPL.DataLabelVar > 0) Then
+                                    If (plotIn.SPL.DataLabelVar > 0) Then
                                         .Labels(.validRowsCount) = GValue
                                     End If
                                 End With
@@ -457,9 +457,9 @@ Partial Module BootstrapModule
                 '----------------------------------------------------
                 '   Connect Points Line (Sorted Data Points)
                 '----------------------------------------------------
-                If ((e.ConnLine.Active Or e.ConnFill.Active) <> 0) Then
-                    For Group = 1 To e.PlotData.NumGroups
-                        With RL.Series(e.ConnLine.ID).Groups(Group)
+                If ((plot.ConnLine.Active Or plot.ConnFill.Active) <> 0) Then
+                    For Group = 1 To plot.PlotData.NumGroups
+                        With RL.Series(plot.ConnLine.ID).Groups(Group)
                             .validRowsCount = RL.Series(0).Groups(Group).validRowsCount
                             ReDim .predictedSums(.validRowsCount)
                             ReDim .YValues(.validRowsCount)
@@ -467,7 +467,7 @@ Partial Module BootstrapModule
 
                             ' Option1 0 keeps input order, 1 orders by scaled X and 2 orders by
                             ' scaled Y. Sorted holds the source index for each output slot.
-                            Select Case (e.ConnLine.Option1)
+                            Select Case (plot.ConnLine.Option1)
                                 Case 0
                                     For K = 1 To .validRowsCount
                                         Sorted(K) = K
@@ -488,12 +488,12 @@ Partial Module BootstrapModule
 
                     ' Leaving here disposes the graphics and the metafile through the Using
                     ' blocks. The label cleanup at the end of the method is skipped.
-                    If (g.CancellationPending = True) Then
+                    If (worker.CancellationPending = True) Then
                         Exit Sub
                     End If
                 End If
 
-                For I = 1 To e.PlotData.NumGroups
+                For I = 1 To plot.PlotData.NumGroups
                     ' This must run after the sums are accumulated and before the residual and
                     ' regression steps, which read Slope, Intercept and MSE from PAR.
                     Call ChartHelpers.UpdateFitStatistics(PAR(I))
@@ -502,21 +502,21 @@ Partial Module BootstrapModule
                 '---------------------------------------------------------------------------
                 '   Calculate Residual Line
                 '---------------------------------------------------------------------------
-                If (e.ResidLine.Active <> 0) Then
-                    ' Init type 2 evaluates the stored fit from d.SPL.CF. Init type 1 uses the
+                If (plot.ResidLine.Active <> 0) Then
+                    ' Init type 2 evaluates the stored fit from plotIn.SPL.CF. Init type 1 uses the
                     ' slope and intercept from PAR. Any other value builds no residual line.
-                    Select Case (d.SPL.GraphicsInitType)
+                    Select Case (plotIn.SPL.GraphicsInitType)
                         Case 2
                             '   Functions
                             Dim FF As CurveFit.FuncDataType
                             Dim X1 As Double
                             Dim XOrig As Double
                             Dim YPred As Double
-                            ReDim FF.P_V(e.PlotData.NumGroups)
+                            ReDim FF.P_V(plot.PlotData.NumGroups)
 
                             '   Pre-Calculated Line Details
-                            For I = 1 To e.PlotData.NumGroups
-                                With RL.Series(e.ResidLine.ID).Groups(I)
+                            For I = 1 To plot.PlotData.NumGroups
+                                With RL.Series(plot.ResidLine.ID).Groups(I)
                                     .validRowsCount = RL.Series(0).Groups(I).validRowsCount
                                     ReDim .predictedSums(.validRowsCount)
                                     ReDim .YValues(.validRowsCount)
@@ -524,22 +524,22 @@ Partial Module BootstrapModule
 
                                     For J = 1 To RL.Series(0).Groups(I).validRowsCount
                                         FF.XVal = RL.Series(0).Groups(I).predictedSums(J)
-                                        FF.XTran = CurveFitMath.ForwardTransform(d.SPL.CF.FPT.XTransNo, FF.XVal)
+                                        FF.XTran = CurveFitMath.ForwardTransform(plotIn.SPL.CF.FPT.XTransNo, FF.XVal)
                                         XOrig = RL.Series(0).Groups(I).predictedSums(J)
-                                        X1 = CurveFitMath.ForwardTransform(d.SPL.CF.FPT.XTransNo, XOrig)
+                                        X1 = CurveFitMath.ForwardTransform(plotIn.SPL.CF.FPT.XTransNo, XOrig)
 
                                         ' FuncType 1 evaluates at the transformed X. RoutineSet 0
                                         ' then back-transforms the prediction and may bias-adjust
                                         ' it. FuncType 2 evaluates at the untransformed X.
-                                        Select Case (d.SPL.CF.FPT.FuncType)
+                                        Select Case (plotIn.SPL.CF.FPT.FuncType)
                                             Case 1
                                                 .predictedSums(J) = XOrig
-                                                Select Case (d.SPL.CF.FPT.RoutineSet)
+                                                Select Case (plotIn.SPL.CF.FPT.RoutineSet)
                                                     Case 0
-                                                        ComputeModelValue(X1, d.SPL.CF.FPT.ModelType, d.SPL.CG(I), YPred)
-                                                        YPred = CurveFitMath.InverseTransform(d.SPL.CF.FPT.YTransNo, YPred)
+                                                        ComputeModelValue(X1, plotIn.SPL.CF.FPT.ModelType, plotIn.SPL.CG(I), YPred)
+                                                        YPred = CurveFitMath.InverseTransform(plotIn.SPL.CF.FPT.YTransNo, YPred)
                                                         '   Inverse Bias Adjust All Predicted Values
-                                                        If (d.SPL.CF.Bias <> 0) Then YPred = CurveFitMath.ApplyBiasTransform(d.SPL.CF.FPT.YTransNo, YPred, d.SPL.CG(I).Sgm2, d.SPL.CG(I).LogSgm2)
+                                                        If (plotIn.SPL.CF.Bias <> 0) Then YPred = CurveFitMath.ApplyBiasTransform(plotIn.SPL.CF.FPT.YTransNo, YPred, plotIn.SPL.CG(I).Sgm2, plotIn.SPL.CG(I).LogSgm2)
                                                         '------------------------------
                                                         .YValues(J) = RL.Series(0).Groups(I).YValues(J)
                                                         ' Y2Values holds the prediction and YValues the
@@ -547,55 +547,55 @@ Partial Module BootstrapModule
                                                         ' segment is drawn between the two.
                                                         .Y2Values(J) = YPred
                                                     Case 2
-                                                        ComputeFitPoint(FF, d.SPL.CF)
+                                                        ComputeFitPoint(FF, plotIn.SPL.CF)
                                                         .YValues(J) = RL.Series(0).Groups(I).YValues(J)
                                                         .Y2Values(J) = FF.FVal
                                                     Case 1
-                                                        ComputeFunctionOutputs(FF, d.SPL.CF)
+                                                        ComputeFunctionOutputs(FF, plotIn.SPL.CF)
                                                         .YValues(J) = RL.Series(0).Groups(I).YValues(J)
                                                         .Y2Values(J) = FF.FVal
                                                     Case 3
-                                                        ComputeFunctionValues(FF, d.SPL.CF)
+                                                        ComputeFunctionValues(FF, plotIn.SPL.CF)
                                                         .YValues(J) = RL.Series(0).Groups(I).YValues(J)
                                                         .Y2Values(J) = FF.FVal
                                                 End Select
                                             Case 2
                                                 .predictedSums(J) = XOrig
-                                                Select Case (d.SPL.CF.FPT.RoutineSet)
+                                                Select Case (plotIn.SPL.CF.FPT.RoutineSet)
                                                     Case 0
-                                                        ComputeModelValue(XOrig, d.SPL.CF.FPT.ModelType, d.SPL.CG(I), YPred)
+                                                        ComputeModelValue(XOrig, plotIn.SPL.CF.FPT.ModelType, plotIn.SPL.CG(I), YPred)
                                                         .predictedSums(J) = XOrig
                                                         .YValues(J) = RL.Series(0).Groups(I).YValues(J)
                                                         .Y2Values(J) = YPred
                                                     Case 2
-                                                        ComputeFitPoint(FF, d.SPL.CF)
+                                                        ComputeFitPoint(FF, plotIn.SPL.CF)
                                                         .YValues(J) = RL.Series(0).Groups(I).YValues(J)
                                                         .Y2Values(J) = FF.FVal
                                                     Case 1
-                                                        ComputeFunctionOutputs(FF, d.SPL.CF)
+                                                        ComputeFunctionOutputs(FF, plotIn.SPL.CF)
                                                         .YValues(J) = RL.Series(0).Groups(I).YValues(J)
                                                         .Y2Values(J) = FF.YTran
                                                     Case 3
-                                                        ComputeFunctionValues(FF, d.SPL.CF)
+                                                        ComputeFunctionValues(FF, plotIn.SPL.CF)
                                                         .YValues(J) = RL.Series(0).Groups(I).YValues(J)
                                                         .Y2Values(J) = FF.YTran
                                                 End Select
                                         End Select
                                     Next J
-                                    Call AxisRangeCalculator.UpdateRange(.validRowsCount, .YValues, e.Axis(0).Scale, e.Axis(0).LogBaseId, YMin, YMax)
-                                    Call AxisRangeCalculator.UpdateRange(.validRowsCount, .Y2Values, e.Axis(0).Scale, e.Axis(0).LogBaseId, YMin, YMax)
+                                    Call AxisRangeCalculator.UpdateRange(.validRowsCount, .YValues, plot.Axis(0).Scale, plot.Axis(0).LogBaseId, YMin, YMax)
+                                    Call AxisRangeCalculator.UpdateRange(.validRowsCount, .Y2Values, plot.Axis(0).Scale, plot.Axis(0).LogBaseId, YMin, YMax)
                                 End With
                             Next I
                         Case 1
                             '   Approximations
 
                             '   Pre-Calculated Line Details
-                            For I = 1 To e.PlotData.NumGroups
+                            For I = 1 To plot.PlotData.NumGroups
                                 ' A group needs at least two contributing points for its slope and
                                 ' intercept. Groups with fewer keep a count of 0, so they draw no
                                 ' residual segments.
                                 If (PAR(I).Count >= 2) Then
-                                    With RL.Series(e.ResidLine.ID).Groups(I)
+                                    With RL.Series(plot.ResidLine.ID).Groups(I)
                                         .validRowsCount = RL.Series(0).Groups(I).validRowsCount
                                         ReDim .predictedSums(.validRowsCount)
                                         ReDim .YValues(.validRowsCount)
@@ -607,7 +607,7 @@ Partial Module BootstrapModule
                                             .Y2Values(J) = PAR(I).Intercept + PAR(I).Slope * .predictedSums(J)
                                         Next J
                                         '------------------------------
-                                        Call AxisRangeCalculator.UpdateRange(.validRowsCount, .YValues, e.Axis(0).Scale, e.Axis(0).LogBaseId, YMin, YMax)
+                                        Call AxisRangeCalculator.UpdateRange(.validRowsCount, .YValues, plot.Axis(0).Scale, plot.Axis(0).LogBaseId, YMin, YMax)
                                     End With
                                 End If
                             Next I
@@ -615,59 +615,59 @@ Partial Module BootstrapModule
                 End If
                 '---------------------------------------------------------------------------
 
-                e.PlotData.N = NumValid
+                plot.PlotData.N = NumValid
                 ' The X log setting is recorded from Axis(2), which supplied the X scale used for
                 ' parsing.
-                e.PlotData.LogScale(e.PlotData.iX) = e.Axis(2).Scale
+                plot.PlotData.LogScale(plot.PlotData.iX) = plot.Axis(2).Scale
 
                 ' Data extremes are in raw, unscaled units and are shared by both X axes.
-                e.Axis(2).Ref.DataMax = XMax
-                e.Axis(2).Ref.DataMin = XMin
+                plot.Axis(2).Ref.DataMax = XMax
+                plot.Axis(2).Ref.DataMin = XMin
 
-                e.Axis(3).Ref.DataMax = XMax
-                e.Axis(3).Ref.DataMin = XMin
+                plot.Axis(3).Ref.DataMax = XMax
+                plot.Axis(3).Ref.DataMin = XMin
 
                 ' The X axes are finalized here, before loess, spline and regression are computed,
                 ' because the regression and confidence grid reads Axis(2).Ref.Minimum and
                 ' Maximum.
-                Call AxisRangeCalculator.SetAxisRange(e.Axis(2), e.Axis(3), XMin, XMax)
+                Call AxisRangeCalculator.SetAxisRange(plot.Axis(2), plot.Axis(3), XMin, XMax)
 
                 '------------------------------------------
                 '   Finalize Axis Parameters
                 '------------------------------------------
-                Call ChartHelpers.ComputeAxisScale(e.Axis(2))
-                Call ChartHelpers.ComputeAxisScale(e.Axis(3))
+                Call ChartHelpers.ComputeAxisScale(plot.Axis(2))
+                Call ChartHelpers.ComputeAxisScale(plot.Axis(3))
                 ' The metafile X range takes the finalized Axis(2) limits that the translation
                 ' uses later.
-                e.Meta.Max(e.Meta.iX) = e.Axis(2).Ref.Maximum
-                e.Meta.Min(e.Meta.iX) = e.Axis(2).Ref.Minimum
+                plot.Meta.Max(plot.Meta.iX) = plot.Axis(2).Ref.Maximum
+                plot.Meta.Min(plot.Meta.iX) = plot.Axis(2).Ref.Minimum
 
 
                 '---------------------------------------------------------------------
                 '   Calculate and Store Loess Line
                 '   (An Iterative Numerical Non-Parametric Curve)
                 '---------------------------------------------------------------------
-                If ((e.Loess.Active Or e.LoessFill.Active) <> 0) Then
+                If ((plot.Loess.Active Or plot.LoessFill.Active) <> 0) Then
                     Dim LSQ_LOESS As Integer
                     Dim Loess_Parameters As RulerReport2.LoessType
 
-                    For I = 1 To e.PlotData.NumGroups
+                    For I = 1 To plot.PlotData.NumGroups
                         LSQ_LOESS = 0
-                        With RL.Series(e.Loess.ID).Groups(I)
+                        With RL.Series(plot.Loess.ID).Groups(I)
                             With Loess_Parameters
                                 .N = RLFP.Series(0).Groups(I).validRowsCount
                                 ' Option1 is a percentage. Example: 30 gives a fraction of 0.30,
                                 ' and anything under 1 is raised to 0.01.
-                                .Frac = e.Loess.Option1 / 100.0#
+                                .Frac = plot.Loess.Option1 / 100.0#
                                 If (.Frac < 0.01) Then .Frac = 0.01
                                 If (.Frac > 99.0#) Then .Frac = 0.99
-                                .NumIters = e.Loess.Option3
-                                .P = e.Loess.Option2 + 1
+                                .NumIters = plot.Loess.Option3
+                                .P = plot.Loess.Option2 + 1
                                 .XMax = XMaxGroup(I)
                                 .XMin = XMinGroup(I)
-                                .NumIntervals = e.Loess.NumCalcs
+                                .NumIntervals = plot.Loess.NumCalcs
                             End With
-                            .validRowsCount = e.Loess.NumCalcs
+                            .validRowsCount = plot.Loess.NumCalcs
 
                             ' Loess runs on the frequency-expanded copy. A nonzero status empties
                             ' the group's curve, so nothing is drawn for it.
@@ -678,7 +678,7 @@ Partial Module BootstrapModule
                             End If
 
                             ' Extends the Y range by the loess curve so the axis covers it.
-                            Call AxisRangeCalculator.UpdateRange(.validRowsCount, .YValues, e.Axis(0).Scale, e.Axis(0).LogBaseId, YMin, YMax)
+                            Call AxisRangeCalculator.UpdateRange(.validRowsCount, .YValues, plot.Axis(0).Scale, plot.Axis(0).LogBaseId, YMin, YMax)
                         End With
                     Next I
                 End If
@@ -687,23 +687,23 @@ Partial Module BootstrapModule
                 '---------------------------------------------------------------------
                 '   Calculate and Store Spline Interpolation Line
                 '---------------------------------------------------------------------
-                If ((e.Spline.Active Or e.SplineFill.Active) <> 0) Then
+                If ((plot.Spline.Active Or plot.SplineFill.Active) <> 0) Then
                     Dim LSQ_SPLINE As Integer
-                    For I = 1 To e.PlotData.NumGroups
+                    For I = 1 To plot.PlotData.NumGroups
                         LSQ_SPLINE = 0
-                        With RL.Series(e.Spline.ID).Groups(I)
-                            .validRowsCount = e.Spline.NumCalcs
+                        With RL.Series(plot.Spline.ID).Groups(I)
+                            .validRowsCount = plot.Spline.NumCalcs
 
                             ' Spline runs on the frequency-expanded copy. A nonzero status empties
                             ' the group's curve, so nothing is drawn for it.
-                            Call PlotCalculations.FitSmoothCurve(RLFP.Series(0).Groups(I).validRowsCount, .validRowsCount, e.Spline.Option1 + 1, RLFP.Series(0).Groups(I).predictedSums, RLFP.Series(0).Groups(I).YValues, .predictedSums, .YValues, LSQ_SPLINE)
+                            Call PlotCalculations.FitSmoothCurve(RLFP.Series(0).Groups(I).validRowsCount, .validRowsCount, plot.Spline.Option1 + 1, RLFP.Series(0).Groups(I).predictedSums, RLFP.Series(0).Groups(I).YValues, .predictedSums, .YValues, LSQ_SPLINE)
 
                             If (LSQ_SPLINE <> 0) Then
                                 .validRowsCount = 0
                             End If
 
                             ' Extends the Y range by the spline curve so the axis covers it.
-                            Call AxisRangeCalculator.UpdateRange(.validRowsCount, .YValues, e.Axis(0).Scale, e.Axis(0).LogBaseId, YMin, YMax)
+                            Call AxisRangeCalculator.UpdateRange(.validRowsCount, .YValues, plot.Axis(0).Scale, plot.Axis(0).LogBaseId, YMin, YMax)
                         End With
                     Next I
                 End If
@@ -712,26 +712,26 @@ Partial Module BootstrapModule
                 '---------------------------------------------------------------------------
                 '   Calculate Confidence Level Indicator Lines
                 '---------------------------------------------------------------------------
-                If ((e.RegLine.Active Or e.RegFill.Active Or e.ConfidenceIndividual.Active Or e.CLIndFill.Active) <> 0) Then
+                If ((plot.RegLine.Active Or plot.RegFill.Active Or plot.ConfidenceIndividual.Active Or plot.CLIndFill.Active) <> 0) Then
                     Dim GXX, GRange As Double
 
                     ' Step between evaluation points across the final X axis range. Example:
                     ' minimum 0, maximum 10, NumCalcs 11 gives a step of 1. NumCalcs must be at
                     ' least 2, or the step becomes infinite.
-                    GRange = (e.Axis(2).Ref.Maximum - e.Axis(2).Ref.Minimum) / (e.ConfidenceIndividual.NumCalcs - 1)
+                    GRange = (plot.Axis(2).Ref.Maximum - plot.Axis(2).Ref.Minimum) / (plot.ConfidenceIndividual.NumCalcs - 1)
 
-                    XXX.XVal = e.Axis(2).Ref.Minimum - GRange
+                    XXX.XVal = plot.Axis(2).Ref.Minimum - GRange
 
-                    For I = 1 To e.PlotData.NumGroups
+                    For I = 1 To plot.PlotData.NumGroups
                         '   Regression Line
-                        If (e.RegLine.ID <> 0) Then
-                            With RL.Series(e.RegLine.ID).Groups(I)
+                        If (plot.RegLine.ID <> 0) Then
+                            With RL.Series(plot.RegLine.ID).Groups(I)
                                 ' Groups with no observations get empty arrays. The evaluation
                                 ' loops skip them through the same GroupCount test.
-                                If (e.GroupCount(I) = 0) Then
+                                If (plot.GroupCount(I) = 0) Then
                                     .validRowsCount = 0
                                 Else
-                                    .validRowsCount = e.ConfidenceIndividual.NumCalcs
+                                    .validRowsCount = plot.ConfidenceIndividual.NumCalcs
                                 End If
 
                                 ReDim .predictedSums(.validRowsCount)
@@ -740,11 +740,11 @@ Partial Module BootstrapModule
                         End If
 
                         '   Confidence Limits
-                        With RL.Series(e.ConfidenceIndividual.ID).Groups(I)
-                            If (e.GroupCount(I) = 0) Then
+                        With RL.Series(plot.ConfidenceIndividual.ID).Groups(I)
+                            If (plot.GroupCount(I) = 0) Then
                                 .validRowsCount = 0
                             Else
-                                .validRowsCount = e.ConfidenceIndividual.NumCalcs
+                                .validRowsCount = plot.ConfidenceIndividual.NumCalcs
                             End If
 
                             ReDim .predictedSums(.validRowsCount)
@@ -754,35 +754,35 @@ Partial Module BootstrapModule
                     Next
                     '------------------------------------------------------------------
 
-                    Select Case (d.SPL.GraphicsInitType)
+                    Select Case (plotIn.SPL.GraphicsInitType)
 
                         '   Pre-Calculated Regression
                         Case 2
-                            For I = 1 To e.ConfidenceIndividual.NumCalcs
+                            For I = 1 To plot.ConfidenceIndividual.NumCalcs
                                 ' Prediction slots are cleared at every step, so one X value never
                                 ' carries results left over from the previous one.
-                                ReDim XXX.P_V(e.PlotData.NumGroups)
+                                ReDim XXX.P_V(plot.PlotData.NumGroups)
                                 XXX.XVal = XXX.XVal + GRange
-                                XXX.XTran = CurveFitMath.ForwardTransform(d.SPL.CF.FPT.XTransNo, XXX.XVal)
+                                XXX.XTran = CurveFitMath.ForwardTransform(plotIn.SPL.CF.FPT.XTransNo, XXX.XVal)
 
-                                Select Case (d.SPL.CF.FPT.FuncType)
+                                Select Case (plotIn.SPL.CF.FPT.FuncType)
                                     Case 1
 
-                                        For J = 1 To e.PlotData.NumGroups
-                                            If (e.GroupCount(J) > 0) Then
-                                                Select Case (d.SPL.CF.FPT.RoutineSet)
+                                        For J = 1 To plot.PlotData.NumGroups
+                                            If (plot.GroupCount(J) > 0) Then
+                                                Select Case (plotIn.SPL.CF.FPT.RoutineSet)
                                                     Case 0
                                                         ' ComputePredictions writes this group's results
                                                         ' into XXX.P_V(J), which is why P_V is sized by the
                                                         ' group count.
-                                                        Call CurveFitMath.ComputePredictions(J, 1, XXX.XTran, XXX, d.SPL.CF, d.SPL.CG(J))
+                                                        Call CurveFitMath.ComputePredictions(J, 1, XXX.XTran, XXX, plotIn.SPL.CF, plotIn.SPL.CG(J))
 
-                                                        With RL.Series(e.RegLine.ID).Groups(J)
+                                                        With RL.Series(plot.RegLine.ID).Groups(J)
                                                             .predictedSums(I) = XXX.XVal
                                                             .YValues(I) = XXX.P_V(J).Yhat
                                                         End With
 
-                                                        With RL.Series(e.ConfidenceIndividual.ID).Groups(J)
+                                                        With RL.Series(plot.ConfidenceIndividual.ID).Groups(J)
                                                             .predictedSums(I) = XXX.XVal
                                                             .YValues(I) = XXX.P_V(J).LCL
                                                             .Y2Values(I) = XXX.P_V(J).UCL
@@ -791,40 +791,40 @@ Partial Module BootstrapModule
                                                         ' The RoutineSet 1, 2 and 3 routines take their
                                                         ' inputs from XXX, which already holds XVal and
                                                         ' XTran for this step.
-                                                        ComputeFitPoint(XXX, d.SPL.CF)
+                                                        ComputeFitPoint(XXX, plotIn.SPL.CF)
 
-                                                        With RL.Series(e.RegLine.ID).Groups(J)
+                                                        With RL.Series(plot.RegLine.ID).Groups(J)
                                                             .predictedSums(I) = XXX.XVal
                                                             .YValues(I) = XXX.YRaw
                                                         End With
 
-                                                        With RL.Series(e.ConfidenceIndividual.ID).Groups(J)
+                                                        With RL.Series(plot.ConfidenceIndividual.ID).Groups(J)
                                                             .predictedSums(I) = XXX.XVal
                                                             .YValues(I) = XXX.LPL
                                                             .Y2Values(I) = XXX.UPL
                                                         End With
                                                     Case 1
-                                                        ComputeFunctionOutputs(XXX, d.SPL.CF)
+                                                        ComputeFunctionOutputs(XXX, plotIn.SPL.CF)
 
-                                                        With RL.Series(e.RegLine.ID).Groups(J)
+                                                        With RL.Series(plot.RegLine.ID).Groups(J)
                                                             .predictedSums(I) = XXX.XVal
                                                             .YValues(I) = XXX.YRaw
                                                         End With
 
-                                                        With RL.Series(e.ConfidenceIndividual.ID).Groups(J)
+                                                        With RL.Series(plot.ConfidenceIndividual.ID).Groups(J)
                                                             .predictedSums(I) = XXX.XVal
                                                             .YValues(I) = XXX.LPL
                                                             .Y2Values(I) = XXX.UPL
                                                         End With
                                                     Case 3
-                                                        ComputeFunctionValues(XXX, d.SPL.CF)
+                                                        ComputeFunctionValues(XXX, plotIn.SPL.CF)
 
-                                                        With RL.Series(e.RegLine.ID).Groups(J)
+                                                        With RL.Series(plot.RegLine.ID).Groups(J)
                                                             .predictedSums(I) = XXX.XVal
                                                             .YValues(I) = XXX.YRaw
                                                         End With
 
-                                                        With RL.Series(e.ConfidenceIndividual.ID).Groups(J)
+                                                        With RL.Series(plot.ConfidenceIndividual.ID).Groups(J)
                                                             .predictedSums(I) = XXX.XVal
                                                             .YValues(I) = XXX.LPL
                                                             .Y2Values(I) = XXX.UPL
@@ -833,18 +833,18 @@ Partial Module BootstrapModule
                                             End If
                                         Next J
                                     Case 2
-                                        For J = 1 To e.PlotData.NumGroups
-                                            If (e.GroupCount(J) > 0) Then
-                                                Select Case (d.SPL.CF.FPT.RoutineSet)
+                                        For J = 1 To plot.PlotData.NumGroups
+                                            If (plot.GroupCount(J) > 0) Then
+                                                Select Case (plotIn.SPL.CF.FPT.RoutineSet)
                                                     Case 0
-                                                        Call CurveFitMath.ComputePredictions(J, 1, XXX.XVal, XXX, d.SPL.CF, d.SPL.CG(J))
+                                                        Call CurveFitMath.ComputePredictions(J, 1, XXX.XVal, XXX, plotIn.SPL.CF, plotIn.SPL.CG(J))
 
-                                                        With RL.Series(e.RegLine.ID).Groups(J)
+                                                        With RL.Series(plot.RegLine.ID).Groups(J)
                                                             .predictedSums(I) = XXX.XVal
                                                             .YValues(I) = XXX.P_V(J).Yhat
                                                         End With
 
-                                                        With RL.Series(e.ConfidenceIndividual.ID).Groups(J)
+                                                        With RL.Series(plot.ConfidenceIndividual.ID).Groups(J)
                                                             .predictedSums(I) = XXX.XVal
                                                             .YValues(I) = XXX.P_V(J).LCL
                                                             .Y2Values(I) = XXX.P_V(J).UCL
@@ -854,14 +854,14 @@ Partial Module BootstrapModule
                                                         ' XTran.
                                                         XXX.XTran = XXX.XVal
 
-                                                        ComputeFitPoint(XXX, d.SPL.CF)
+                                                        ComputeFitPoint(XXX, plotIn.SPL.CF)
 
-                                                        With RL.Series(e.RegLine.ID).Groups(J)
+                                                        With RL.Series(plot.RegLine.ID).Groups(J)
                                                             .predictedSums(I) = XXX.XVal
                                                             .YValues(I) = XXX.FVal
                                                         End With
 
-                                                        With RL.Series(e.ConfidenceIndividual.ID).Groups(J)
+                                                        With RL.Series(plot.ConfidenceIndividual.ID).Groups(J)
                                                             .predictedSums(I) = XXX.XVal
                                                             .YValues(I) = XXX.LPL
                                                             .Y2Values(I) = XXX.UPL
@@ -869,14 +869,14 @@ Partial Module BootstrapModule
                                                     Case 1
                                                         XXX.XTran = XXX.XVal
 
-                                                        ComputeFunctionOutputs(XXX, d.SPL.CF)
+                                                        ComputeFunctionOutputs(XXX, plotIn.SPL.CF)
 
-                                                        With RL.Series(e.RegLine.ID).Groups(J)
+                                                        With RL.Series(plot.RegLine.ID).Groups(J)
                                                             .predictedSums(I) = XXX.XVal
                                                             .YValues(I) = XXX.FVal
                                                         End With
 
-                                                        With RL.Series(e.ConfidenceIndividual.ID).Groups(J)
+                                                        With RL.Series(plot.ConfidenceIndividual.ID).Groups(J)
                                                             .predictedSums(I) = XXX.XVal
                                                             .YValues(I) = XXX.LPL
                                                             .Y2Values(I) = XXX.UPL
@@ -884,14 +884,14 @@ Partial Module BootstrapModule
                                                     Case 3
                                                         XXX.XTran = XXX.XVal
 
-                                                        ComputeFunctionValues(XXX, d.SPL.CF)
+                                                        ComputeFunctionValues(XXX, plotIn.SPL.CF)
 
-                                                        With RL.Series(e.RegLine.ID).Groups(J)
+                                                        With RL.Series(plot.RegLine.ID).Groups(J)
                                                             .predictedSums(I) = XXX.XVal
                                                             .YValues(I) = XXX.FVal
                                                         End With
 
-                                                        With RL.Series(e.ConfidenceIndividual.ID).Groups(J)
+                                                        With RL.Series(plot.ConfidenceIndividual.ID).Groups(J)
                                                             .predictedSums(I) = XXX.XVal
                                                             .YValues(I) = XXX.LPL
                                                             .Y2Values(I) = XXX.UPL
@@ -905,35 +905,35 @@ Partial Module BootstrapModule
                         ' Select runs, so the start is used once.
                         Case 1
                             '   Parameters were Estimated to obtain Regression Lines
-                            For I = 1 To e.ConfidenceIndividual.NumCalcs
+                            For I = 1 To plot.ConfidenceIndividual.NumCalcs
                                 Dim Std As Double
                                 Dim YFit As Double
-                                ReDim XXX.P_V(e.PlotData.NumGroups)
+                                ReDim XXX.P_V(plot.PlotData.NumGroups)
                                 XXX.XVal = XXX.XVal + GRange
 
                                 ' With FuncType 1 the line is evaluated at the transformed X.
                                 ' Otherwise it uses the raw grid X.
                                 XXX.XTran = CurveFitMath.ForwardTransform(6, XXX.XVal)
 
-                                If (d.SPL.CF.FPT.FuncType = 1) Then
+                                If (plotIn.SPL.CF.FPT.FuncType = 1) Then
                                     GXX = XXX.XTran
                                 Else
                                     GXX = XXX.XVal
                                 End If
 
-                                For J = 1 To e.PlotData.NumGroups
+                                For J = 1 To plot.PlotData.NumGroups
                                     ' Case 1 has no prediction intervals, so the band is the
                                     ' fitted value plus or minus half the root mean squared error.
                                     ' Example: MSE 4 gives a band of +/-1.
                                     Std = Math.Sqrt(PAR(J).MSE) / 2.0#
                                     YFit = PAR(J).Intercept + PAR(J).Slope * GXX
 
-                                    With RL.Series(e.RegLine.ID).Groups(J)
+                                    With RL.Series(plot.RegLine.ID).Groups(J)
                                         .predictedSums(I) = GXX
                                         .YValues(I) = YFit
                                     End With
 
-                                    With RL.Series(e.ConfidenceIndividual.ID).Groups(J)
+                                    With RL.Series(plot.ConfidenceIndividual.ID).Groups(J)
                                         .predictedSums(I) = GXX
                                         .YValues(I) = YFit - Std
                                         .Y2Values(I) = YFit + Std
@@ -943,22 +943,22 @@ Partial Module BootstrapModule
                             '-------------------------------------------------------------
                     End Select
 
-                    For I = 1 To e.PlotData.NumGroups
-                        If (e.GroupCount(I) > 0) Then
-                            If ((e.RegLine.Active Or e.RegFill.Active) <> 0) Then
-                                With RL.Series(e.RegLine.ID).Groups(I)
+                    For I = 1 To plot.PlotData.NumGroups
+                        If (plot.GroupCount(I) > 0) Then
+                            If ((plot.RegLine.Active Or plot.RegFill.Active) <> 0) Then
+                                With RL.Series(plot.RegLine.ID).Groups(I)
                                     ' The count is reset to NumCalcs for groups with data, and the
                                     ' Y range is widened by the whole curve and both limits.
-                                    .validRowsCount = e.ConfidenceIndividual.NumCalcs
-                                    Call AxisRangeCalculator.UpdateRange(.validRowsCount, .YValues, e.Axis(0).Scale, e.Axis(0).LogBaseId, YMin, YMax)
+                                    .validRowsCount = plot.ConfidenceIndividual.NumCalcs
+                                    Call AxisRangeCalculator.UpdateRange(.validRowsCount, .YValues, plot.Axis(0).Scale, plot.Axis(0).LogBaseId, YMin, YMax)
                                 End With
                             End If
 
-                            If ((e.ConfidenceIndividual.Active Or e.CLIndFill.Active) <> 0) Then
-                                With RL.Series(e.ConfidenceIndividual.ID).Groups(I)
-                                    .validRowsCount = e.ConfidenceIndividual.NumCalcs
-                                    Call AxisRangeCalculator.UpdateRange(.validRowsCount, .YValues, e.Axis(0).Scale, e.Axis(0).LogBaseId, YMin, YMax)
-                                    Call AxisRangeCalculator.UpdateRange(.validRowsCount, .Y2Values, e.Axis(0).Scale, e.Axis(0).LogBaseId, YMin, YMax)
+                            If ((plot.ConfidenceIndividual.Active Or plot.CLIndFill.Active) <> 0) Then
+                                With RL.Series(plot.ConfidenceIndividual.ID).Groups(I)
+                                    .validRowsCount = plot.ConfidenceIndividual.NumCalcs
+                                    Call AxisRangeCalculator.UpdateRange(.validRowsCount, .YValues, plot.Axis(0).Scale, plot.Axis(0).LogBaseId, YMin, YMax)
+                                    Call AxisRangeCalculator.UpdateRange(.validRowsCount, .Y2Values, plot.Axis(0).Scale, plot.Axis(0).LogBaseId, YMin, YMax)
                                 End With
                             End If
                         End If
@@ -966,60 +966,60 @@ Partial Module BootstrapModule
                 End If
                 '---------------------------------------------------------------------------
 
-                e.Axis(0).Ref.DataMax = YMax
-                e.Axis(0).Ref.DataMin = YMin
-                e.Axis(1).Ref.DataMax = YMax
-                e.Axis(1).Ref.DataMin = YMin
+                plot.Axis(0).Ref.DataMax = YMax
+                plot.Axis(0).Ref.DataMin = YMin
+                plot.Axis(1).Ref.DataMax = YMax
+                plot.Axis(1).Ref.DataMin = YMin
 
-                Call ChartAxisHelpers.SetAxisVisibility(e)
+                Call ChartAxisHelpers.SetAxisVisibility(plot)
 
-                e.PlotData.LogScale(e.PlotData.iY) = e.Axis(0).Scale
+                plot.PlotData.LogScale(plot.PlotData.iY) = plot.Axis(0).Scale
 
                 ' Must follow every UpdateRange call above, or curves could fall outside the Y
                 ' axis.
-                Call AxisRangeCalculator.SetAxisRange(e.Axis(0), e.Axis(1), YMin, YMax)
+                Call AxisRangeCalculator.SetAxisRange(plot.Axis(0), plot.Axis(1), YMin, YMax)
 
                 ' Cancellation is checked between the heavy stages so a pending cancel stops
                 ' before drawing starts.
-                If (g.CancellationPending = True) Then
+                If (worker.CancellationPending = True) Then
                     Exit Sub
                 End If
 
                 '--------------------------
                 ReDim Preserve PlotArray(NumValid)
 
-                ' Label texts are built from d.SPL here and cleared again after drawing.
-                Call ChartHelpers.BuildLabelText(e.Axis(2).Label, d.SPL)
-                Call ChartHelpers.BuildLabelText(e.Axis(3).Label, d.SPL)
-                Call ChartHelpers.BuildLabelText(e.Axis(0).Label, d.SPL)
-                Call ChartHelpers.BuildLabelText(e.Axis(1).Label, d.SPL)
-                Call ChartHelpers.BuildLabelText(e.Labs.Title1(2), d.SPL)
-                Call ChartHelpers.BuildLabelText(e.Labs.Title2(2), d.SPL)
-                Call ChartHelpers.BuildLabelText(e.Labs.Title1(3), d.SPL)
-                Call ChartHelpers.BuildLabelText(e.Labs.Title2(3), d.SPL)
-                Call ChartHelpers.BuildLabelText(e.Labs.Title1(0), d.SPL)
-                Call ChartHelpers.BuildLabelText(e.Labs.Title2(0), d.SPL)
-                Call ChartHelpers.BuildLabelText(e.Labs.Title1(1), d.SPL)
-                Call ChartHelpers.BuildLabelText(e.Labs.Title2(1), d.SPL)
+                ' Label texts are built from plotIn.SPL here and cleared again after drawing.
+                Call ChartHelpers.BuildLabelText(plot.Axis(2).Label, plotIn.SPL)
+                Call ChartHelpers.BuildLabelText(plot.Axis(3).Label, plotIn.SPL)
+                Call ChartHelpers.BuildLabelText(plot.Axis(0).Label, plotIn.SPL)
+                Call ChartHelpers.BuildLabelText(plot.Axis(1).Label, plotIn.SPL)
+                Call ChartHelpers.BuildLabelText(plot.Labs.Title1(2), plotIn.SPL)
+                Call ChartHelpers.BuildLabelText(plot.Labs.Title2(2), plotIn.SPL)
+                Call ChartHelpers.BuildLabelText(plot.Labs.Title1(3), plotIn.SPL)
+                Call ChartHelpers.BuildLabelText(plot.Labs.Title2(3), plotIn.SPL)
+                Call ChartHelpers.BuildLabelText(plot.Labs.Title1(0), plotIn.SPL)
+                Call ChartHelpers.BuildLabelText(plot.Labs.Title2(0), plotIn.SPL)
+                Call ChartHelpers.BuildLabelText(plot.Labs.Title1(1), plotIn.SPL)
+                Call ChartHelpers.BuildLabelText(plot.Labs.Title2(1), plotIn.SPL)
 
-                For I = 1 To e.Labs.NumComments
-                    Call ChartHelpers.BuildLabelText(e.Labs.Comments(I), d.SPL)
+                For I = 1 To plot.Labs.NumComments
+                    Call ChartHelpers.BuildLabelText(plot.Labs.Comments(I), plotIn.SPL)
                 Next
-                Call ChartHelpers.BuildLabelText(e.Legend.Label, d.SPL)
-                Call ChartHelpers.BuildLabelText(e.Legend.Label2, d.SPL)
+                Call ChartHelpers.BuildLabelText(plot.Legend.Label, plotIn.SPL)
+                Call ChartHelpers.BuildLabelText(plot.Legend.Label2, plotIn.SPL)
 
-                If (g.CancellationPending = True) Then
+                If (worker.CancellationPending = True) Then
                     Exit Sub
                 End If
 
                 ' The Y axes are scaled only after SetAxisRange has the final Y extremes.
-                Call ChartHelpers.ComputeAxisScale(e.Axis(0))
-                Call ChartHelpers.ComputeAxisScale(e.Axis(1))
+                Call ChartHelpers.ComputeAxisScale(plot.Axis(0))
+                Call ChartHelpers.ComputeAxisScale(plot.Axis(1))
 
                 ' The metafile Y range takes the finalized Axis(0) limits that the translation
                 ' uses later.
-                e.Meta.Max(e.Meta.iY) = e.Axis(0).Ref.Maximum
-                e.Meta.Min(e.Meta.iY) = e.Axis(0).Ref.Minimum
+                plot.Meta.Max(plot.Meta.iY) = plot.Axis(0).Ref.Maximum
+                plot.Meta.Min(plot.Meta.iY) = plot.Axis(0).Ref.Minimum
 
                 '------------------------------------------
                 '   X-Axis Title/Sub Title
@@ -1028,14 +1028,14 @@ Partial Module BootstrapModule
                 '-----------------------------------------
                 '   Find Origin of Intersecting Axes Scales
                 '-----------------------------------------
-                Call LineRenderer.FindAxisOrigin(e.Axis(0), gr, 0.0#)
-                Call LineRenderer.FindAxisOrigin(e.Axis(1), gr, 0.0#)
-                Call LineRenderer.FindAxisOrigin(e.Axis(3), gr, 0.0#)
-                Call LineRenderer.FindAxisOrigin(e.Axis(2), gr, 0.0#)
+                Call LineRenderer.FindAxisOrigin(plot.Axis(0), gr, 0.0#)
+                Call LineRenderer.FindAxisOrigin(plot.Axis(1), gr, 0.0#)
+                Call LineRenderer.FindAxisOrigin(plot.Axis(3), gr, 0.0#)
+                Call LineRenderer.FindAxisOrigin(plot.Axis(2), gr, 0.0#)
                 '------------------------------------------
                 '   Initialize Extra Line Array Structure
                 '------------------------------------------
-                Call AxisRangeCalculator.InitExtraLines(e.NumExtraLines, e.ExtraLines, e.ExtraLineAddEnds, e.GridLine1(0), e.GridLine2(0), e.GridLine1(1), e.GridLine2(1))
+                Call AxisRangeCalculator.InitExtraLines(plot.NumExtraLines, plot.ExtraLines, plot.ExtraLineAddEnds, plot.GridLine1(0), plot.GridLine2(0), plot.GridLine1(1), plot.GridLine2(1))
 
                 '------------------------------------------
                 '   Determine Legend Parameters
@@ -1045,74 +1045,74 @@ Partial Module BootstrapModule
                 LegendFlag = False
                 ' Active and Show are combined bitwise with And, so both must share a set bit.
                 ' This holds when both are 0/1 flags.
-                If ((e.RegLine.Active And e.Legend.TLab(1).Show) <> 0) Then LegendFlag = True
-                If ((e.ResidLine.Active And e.Legend.TLab(2).Show) <> 0) Then LegendFlag = True
-                If ((d.SPL.CF.FPT.NoCI = 0) AndAlso ((e.ConfidenceIndividual.Active And e.Legend.TLab(3).Show) <> 0)) Then LegendFlag = True
-                If ((e.Loess.Active And e.Legend.TLab(4).Show) <> 0) Then LegendFlag = True
-                If ((e.Spline.Active And e.Legend.TLab(5).Show) <> 0) Then LegendFlag = True
-                If ((e.ConnLine.Active And e.Legend.TLab(6).Show) <> 0) Then LegendFlag = True
-                If ((e.MeanLineVert.Active And e.Legend.TLab(7).Show) <> 0) Then LegendFlag = True
-                If ((e.MeanLineHort.Active And e.Legend.TLab(8).Show) <> 0) Then LegendFlag = True
+                If ((plot.RegLine.Active And plot.Legend.TLab(1).Show) <> 0) Then LegendFlag = True
+                If ((plot.ResidLine.Active And plot.Legend.TLab(2).Show) <> 0) Then LegendFlag = True
+                If ((plotIn.SPL.CF.FPT.NoCI = 0) AndAlso ((plot.ConfidenceIndividual.Active And plot.Legend.TLab(3).Show) <> 0)) Then LegendFlag = True
+                If ((plot.Loess.Active And plot.Legend.TLab(4).Show) <> 0) Then LegendFlag = True
+                If ((plot.Spline.Active And plot.Legend.TLab(5).Show) <> 0) Then LegendFlag = True
+                If ((plot.ConnLine.Active And plot.Legend.TLab(6).Show) <> 0) Then LegendFlag = True
+                If ((plot.MeanLineVert.Active And plot.Legend.TLab(7).Show) <> 0) Then LegendFlag = True
+                If ((plot.MeanLineHort.Active And plot.Legend.TLab(8).Show) <> 0) Then LegendFlag = True
 
                 NumLinesOn = 0
-                Call LegendLayout.CountActiveLines(NumLinesOn, e.NumLines, e.Legend, e.ExtraLines, e.Line)
-                Call LegendLayout.CountActiveSymbols(NumLinesOn, e.Legend, e.ExtraSymbols)
+                Call LegendLayout.CountActiveLines(NumLinesOn, plot.NumLines, plot.Legend, plot.ExtraLines, plot.Line)
+                Call LegendLayout.CountActiveSymbols(NumLinesOn, plot.Legend, plot.ExtraSymbols)
 
                 If (NumLinesOn > 0) Then LegendFlag = True
 
 
                 '   Legend Groups
-                If (d.SPL.IndPlots = 0) Then
+                If (plotIn.SPL.IndPlots = 0) Then
                     For Group = 1 To MaxNumGroupsReformatted
-                        e.Legend.GLab(Group).ShowGroup = True
+                        plot.Legend.GLab(Group).ShowGroup = True
                     Next
                     ' With combined plots every listed group is shown, and visibility is computed
                     ' over all groups.
-                    Call LegendLayout.UpdateLegendVisibility(e.PlotData.NumGroups, LegendFlag, e.Legend)
+                    Call LegendLayout.UpdateLegendVisibility(plot.PlotData.NumGroups, LegendFlag, plot.Legend)
                 Else
                     For Group = 1 To MaxNumGroupsReformatted
                         ' With separate plots only groups that kept at least one point are shown.
-                        e.Legend.GLab(Group).ShowGroup = (RL.Series(0).Groups(Group).validRowsCount > 0)
+                        plot.Legend.GLab(Group).ShowGroup = (RL.Series(0).Groups(Group).validRowsCount > 0)
                     Next
-                    Call LegendLayout.UpdateLegendVisibility(1, LegendFlag, e.Legend)
+                    Call LegendLayout.UpdateLegendVisibility(1, LegendFlag, plot.Legend)
                 End If
                 '---------------------------------------
 
                 ' Determine Legend Formatting
-                Call LegendLayout.LayoutLegendSections(1, e.Legend, gr)
+                Call LegendLayout.LayoutLegendSections(1, plot.Legend, gr)
 
                 ' Determine Plotting Arrangement of Legend/Grid with respect to the Extra Line Groups
-                Call LegendLayout.DrawScatterLegendEntries(1, e, gr)
+                Call LegendLayout.DrawScatterLegendEntries(1, plot, gr)
 
                 ' The entry array is resized between the two passes from the count the first pass
                 ' left in NumEntries, with 10 spare slots.
-                ReDim e.Legend.Entry(e.Legend.NumEntries + 10)
+                ReDim plot.Legend.Entry(plot.Legend.NumEntries + 10)
 
                 ' The second pass writes into the array sized from the first pass.
-                Call LegendLayout.DrawScatterLegendEntries(2, e, gr)
+                Call LegendLayout.DrawScatterLegendEntries(2, plot, gr)
 
                 ' Determine PD Plotting Rectangle
-                Call LegendLayout.ArrangeLegend(e.PlotData.DataWidth, e.PlotData.DataHeight, e.Legend)
+                Call LegendLayout.ArrangeLegend(plot.PlotData.DataWidth, plot.PlotData.DataHeight, plot.Legend)
 
-                If (g.CancellationPending = True) Then
+                If (worker.CancellationPending = True) Then
                     Exit Sub
                 End If
 
                 '---------------------------------------
                 '   Add PlotDiagram Data
-                Call AxisGeometry.AddPlotDiagram(e, gr)
+                Call AxisGeometry.AddPlotDiagram(plot, gr)
 
                 '-----------------------
                 '   Draw Background Fill
-                If (e.PlotData.ShowBackgroundFill <> 0) Then
+                If (plot.PlotData.ShowBackgroundFill <> 0) Then
                     ' The background covers the whole metafile, from 0 to RightEdge across and
                     ' from 0 to Bottom down.
-                    Call LineRenderer.FillLegendArea(e.PlotData.BackgroundTransparency, e.PlotData.BackgroundFill, 0, e.Meta.RightEdge, 0, e.Meta.Bottom, gr)
+                    Call LineRenderer.FillLegendArea(plot.PlotData.BackgroundTransparency, plot.PlotData.BackgroundFill, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, gr)
                 End If
 
                 '   Draw Background Frame
-                If (e.PlotData.ShowBackgroundFrame <> 0) Then
-                    Call LineRenderer.DrawLegendFrame(e.PlotData.BackgroundFrame, 0, e.Meta.RightEdge, 0, e.Meta.Bottom, gr)
+                If (plot.PlotData.ShowBackgroundFrame <> 0) Then
+                    Call LineRenderer.DrawLegendFrame(plot.PlotData.BackgroundFrame, 0, plot.Meta.RightEdge, 0, plot.Meta.Bottom, gr)
                 End If
 
                 '------------------------------------------
@@ -1124,42 +1124,42 @@ Partial Module BootstrapModule
                 Dim BottomEdge As Integer
 
                 ' The interior rectangle is the axis box widened by each axis's extension.
-                LeftEdge = e.Meta.AxisLoc(0) - e.Meta.iExtend(0)
-                RightEdge = e.Meta.AxisLoc(1) + e.Meta.iExtend(1)
-                TopEdge = e.Meta.AxisLoc(2) - e.Meta.iExtend(3)
-                BottomEdge = e.Meta.AxisLoc(3) + e.Meta.iExtend(2)
+                LeftEdge = plot.Meta.AxisLoc(0) - plot.Meta.iExtend(0)
+                RightEdge = plot.Meta.AxisLoc(1) + plot.Meta.iExtend(1)
+                TopEdge = plot.Meta.AxisLoc(2) - plot.Meta.iExtend(3)
+                BottomEdge = plot.Meta.AxisLoc(3) + plot.Meta.iExtend(2)
 
-                If (e.PlotData.ShowInteriorFill <> 0) Then
-                    Call LineRenderer.FillLegendArea(e.PlotData.InteriorTransparency, e.PlotData.InteriorFill, LeftEdge, RightEdge, TopEdge, BottomEdge, gr)
+                If (plot.PlotData.ShowInteriorFill <> 0) Then
+                    Call LineRenderer.FillLegendArea(plot.PlotData.InteriorTransparency, plot.PlotData.InteriorFill, LeftEdge, RightEdge, TopEdge, BottomEdge, gr)
                 End If
 
                 '------------------------------------------
                 '   Determine Meta File Translation Parameters
                 '------------------------------------------
-                Call AxisGeometry.ComputeSlopeIntercept(e.Meta.Min(e.Meta.iY), e.Meta.Max(e.Meta.iY), e.Meta.AxisLoc(3), e.Meta.AxisLoc(2), e.Meta.Intercept(e.Meta.iY), e.Meta.Slope(e.Meta.iY))
-                Call AxisGeometry.ComputeSlopeIntercept(e.Meta.Min(e.Meta.iX), e.Meta.Max(e.Meta.iX), e.Meta.AxisLoc(0), e.Meta.AxisLoc(1), e.Meta.Intercept(e.Meta.iX), e.Meta.Slope(e.Meta.iX))
+                Call AxisGeometry.ComputeSlopeIntercept(plot.Meta.Min(plot.Meta.iY), plot.Meta.Max(plot.Meta.iY), plot.Meta.AxisLoc(3), plot.Meta.AxisLoc(2), plot.Meta.Intercept(plot.Meta.iY), plot.Meta.Slope(plot.Meta.iY))
+                Call AxisGeometry.ComputeSlopeIntercept(plot.Meta.Min(plot.Meta.iX), plot.Meta.Max(plot.Meta.iX), plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.Intercept(plot.Meta.iX), plot.Meta.Slope(plot.Meta.iX))
 
                 ' Both axes of each X or Y pair share one translation, so primary and secondary
                 ' ticks line up.
-                e.Axis(3).Intercept = e.Meta.Intercept(e.Meta.iX)
-                e.Axis(3).Slope = e.Meta.Slope(e.Meta.iX)
-                e.Axis(2).Intercept = e.Meta.Intercept(e.Meta.iX)
-                e.Axis(2).Slope = e.Meta.Slope(e.Meta.iX)
+                plot.Axis(3).Intercept = plot.Meta.Intercept(plot.Meta.iX)
+                plot.Axis(3).Slope = plot.Meta.Slope(plot.Meta.iX)
+                plot.Axis(2).Intercept = plot.Meta.Intercept(plot.Meta.iX)
+                plot.Axis(2).Slope = plot.Meta.Slope(plot.Meta.iX)
 
-                e.Axis(0).Intercept = e.Meta.Intercept(e.Meta.iY)
-                e.Axis(0).Slope = e.Meta.Slope(e.Meta.iY)
-                e.Axis(1).Intercept = e.Meta.Intercept(e.Meta.iY)
-                e.Axis(1).Slope = e.Meta.Slope(e.Meta.iY)
+                plot.Axis(0).Intercept = plot.Meta.Intercept(plot.Meta.iY)
+                plot.Axis(0).Slope = plot.Meta.Slope(plot.Meta.iY)
+                plot.Axis(1).Intercept = plot.Meta.Intercept(plot.Meta.iY)
+                plot.Axis(1).Slope = plot.Meta.Slope(plot.Meta.iY)
 
-                If (g.CancellationPending = True) Then
+                If (worker.CancellationPending = True) Then
                     Exit Sub
                 End If
 
                 ' Each axis gets a preliminary pass with part -1 before the ordered paint loop.
-                Call LineRenderer.DrawAxisPart(-1, e.Axis(0), e.Meta, gr)
-                Call LineRenderer.DrawAxisPart(-1, e.Axis(1), e.Meta, gr)
-                Call LineRenderer.DrawAxisPart(-1, e.Axis(2), e.Meta, gr)
-                Call LineRenderer.DrawAxisPart(-1, e.Axis(3), e.Meta, gr)
+                Call LineRenderer.DrawAxisPart(-1, plot.Axis(0), plot.Meta, gr)
+                Call LineRenderer.DrawAxisPart(-1, plot.Axis(1), plot.Meta, gr)
+                Call LineRenderer.DrawAxisPart(-1, plot.Axis(2), plot.Meta, gr)
+                Call LineRenderer.DrawAxisPart(-1, plot.Axis(3), plot.Meta, gr)
 
 
                 '------------------------------------------
@@ -1168,38 +1168,38 @@ Partial Module BootstrapModule
                 Call AxisRangeCalculator.GetPaintOrder(1, LineBoxLen, LineBox)
 
                 ' The upper bound is inclusive, so NumPaintListBoxOrder + 1 items are painted.
-                For I = 0 To e.NumPaintListBoxOrder
+                For I = 0 To plot.NumPaintListBoxOrder
                     ' Checked before every item so a cancel stops between items.
-                    If (g.CancellationPending = True) Then
+                    If (worker.CancellationPending = True) Then
                         Exit Sub
                     End If
 
-                    J = LineBox(e.PaintListBoxOrder(I))
+                    J = LineBox(plot.PaintListBoxOrder(I))
 
                     Select Case J
                         Case 48 'Legend
-                            If (e.Legend.ShowLegend <> 0) Then
+                            If (plot.Legend.ShowLegend <> 0) Then
                                 '----------------------------------
                                 '   Add Legend Data
-                                Call LegendLayout.DrawScatterLegend(e, gr)
+                                Call LegendLayout.DrawScatterLegend(plot, gr)
                             End If
 
                         Case 5 '   Tick Labels
-                            If (e.Axis(2).Ref.Active <> 0) Then
-                                Call AxisGeometry.DrawTickLabels(e.Axis(2), gr)
+                            If (plot.Axis(2).Ref.Active <> 0) Then
+                                Call AxisGeometry.DrawTickLabels(plot.Axis(2), gr)
                             End If
 
-                            If (e.Axis(3).Ref.Active <> 0) Then
-                                Call AxisGeometry.DrawTickLabels(e.Axis(3), gr)
+                            If (plot.Axis(3).Ref.Active <> 0) Then
+                                Call AxisGeometry.DrawTickLabels(plot.Axis(3), gr)
                             End If
 
                         Case 4 '   Axis Line(s) 
-                            If (e.Axis(2).Line.Active = 1) Then
-                                Call LineRenderer.DrawAxisPart(4, e.Axis(2), e.Meta, gr)
+                            If (plot.Axis(2).Line.Active = 1) Then
+                                Call LineRenderer.DrawAxisPart(4, plot.Axis(2), plot.Meta, gr)
                             End If
 
-                            If (e.Axis(3).Line.Active = 1) Then
-                                Call LineRenderer.DrawAxisPart(4, e.Axis(3), e.Meta, gr)
+                            If (plot.Axis(3).Line.Active = 1) Then
+                                Call LineRenderer.DrawAxisPart(4, plot.Axis(3), plot.Meta, gr)
                             End If
 
                         Case 6 '   Axis Ticks
@@ -1207,136 +1207,136 @@ Partial Module BootstrapModule
                             ' ended when PAR was initialized.
                             FILLFLAG = False
 
-                            If (e.Axis(2).TickMajor.Active <> 0) Then FILLFLAG = True
-                            If (e.Axis(2).TickMinor.Active <> 0) Then FILLFLAG = True
+                            If (plot.Axis(2).TickMajor.Active <> 0) Then FILLFLAG = True
+                            If (plot.Axis(2).TickMinor.Active <> 0) Then FILLFLAG = True
                             If (FILLFLAG = True) Then
-                                Call LineRenderer.DrawAxisPart(6, e.Axis(2), e.Meta, gr)
+                                Call LineRenderer.DrawAxisPart(6, plot.Axis(2), plot.Meta, gr)
                             End If
 
                             FILLFLAG = False
-                            If (e.Axis(3).TickMajor.Active <> 0) Then FILLFLAG = True
-                            If (e.Axis(3).TickMinor.Active <> 0) Then FILLFLAG = True
+                            If (plot.Axis(3).TickMajor.Active <> 0) Then FILLFLAG = True
+                            If (plot.Axis(3).TickMinor.Active <> 0) Then FILLFLAG = True
 
-                            Call LineRenderer.DrawAxisPart(6, e.Axis(3), e.Meta, gr)
+                            Call LineRenderer.DrawAxisPart(6, plot.Axis(3), plot.Meta, gr)
 
                         Case 2 '   Grid Lines
                             FILLFLAG = False
-                            If (e.Axis(2).GridMajor.Active <> 0) Then FILLFLAG = True
-                            If (e.Axis(2).GridMinor.Active <> 0) Then FILLFLAG = True
+                            If (plot.Axis(2).GridMajor.Active <> 0) Then FILLFLAG = True
+                            If (plot.Axis(2).GridMinor.Active <> 0) Then FILLFLAG = True
                             If (FILLFLAG = True) Then
-                                Call LineRenderer.DrawAxisPart(2, e.Axis(2), e.Meta, gr)
+                                Call LineRenderer.DrawAxisPart(2, plot.Axis(2), plot.Meta, gr)
                             End If
                             '
                             If (FILLFLAG = False) Then
-                                If (e.Axis(3).GridMajor.Active <> 0) Then FILLFLAG = True
-                                If (e.Axis(3).GridMinor.Active <> 0) Then FILLFLAG = True
+                                If (plot.Axis(3).GridMajor.Active <> 0) Then FILLFLAG = True
+                                If (plot.Axis(3).GridMinor.Active <> 0) Then FILLFLAG = True
                                 If (FILLFLAG = True) Then
-                                    Call LineRenderer.DrawAxisPart(2, e.Axis(3), e.Meta, gr)
+                                    Call LineRenderer.DrawAxisPart(2, plot.Axis(3), plot.Meta, gr)
                                 End If
                             End If
 
-                            With e
+                            With plot
                                 Call LineRenderer.DrawExtraLines(3, .Meta, .NumExtraLines, .ExtraLines, .ExtraLineAddEnds, .Axis(0), .Axis(2), gr)
                             End With
 
                         Case 8 '   Tick Labels
-                            If (e.Axis(0).Ref.Active <> 0) Then
-                                Call AxisGeometry.DrawTickLabels(e.Axis(0), gr)
+                            If (plot.Axis(0).Ref.Active <> 0) Then
+                                Call AxisGeometry.DrawTickLabels(plot.Axis(0), gr)
                             End If
 
-                            If (e.Axis(1).Ref.Active <> 0) Then
-                                Call AxisGeometry.DrawTickLabels(e.Axis(1), gr)
+                            If (plot.Axis(1).Ref.Active <> 0) Then
+                                Call AxisGeometry.DrawTickLabels(plot.Axis(1), gr)
                             End If
 
                         Case 7 '   Axis Line(s) 
-                            If (e.Axis(0).Line.Active = 1) Then
-                                Call LineRenderer.DrawAxisPart(7, e.Axis(0), e.Meta, gr)
+                            If (plot.Axis(0).Line.Active = 1) Then
+                                Call LineRenderer.DrawAxisPart(7, plot.Axis(0), plot.Meta, gr)
                             End If
 
-                            If (e.Axis(1).Line.Active = 1) Then
-                                Call LineRenderer.DrawAxisPart(7, e.Axis(1), e.Meta, gr)
+                            If (plot.Axis(1).Line.Active = 1) Then
+                                Call LineRenderer.DrawAxisPart(7, plot.Axis(1), plot.Meta, gr)
                             End If
 
                         Case 9 '   Axis Ticks
                             FILLFLAG = False
-                            If (e.Axis(0).TickMajor.Active <> 0) Then FILLFLAG = True
-                            If (e.Axis(0).TickMinor.Active <> 0) Then FILLFLAG = True
+                            If (plot.Axis(0).TickMajor.Active <> 0) Then FILLFLAG = True
+                            If (plot.Axis(0).TickMinor.Active <> 0) Then FILLFLAG = True
                             If (FILLFLAG = True) Then
-                                Call LineRenderer.DrawAxisPart(9, e.Axis(0), e.Meta, gr)
+                                Call LineRenderer.DrawAxisPart(9, plot.Axis(0), plot.Meta, gr)
                             End If
 
                             FILLFLAG = False
-                            If (e.Axis(1).TickMajor.Active <> 0) Then FILLFLAG = True
-                            If (e.Axis(1).TickMinor.Active <> 0) Then FILLFLAG = True
+                            If (plot.Axis(1).TickMajor.Active <> 0) Then FILLFLAG = True
+                            If (plot.Axis(1).TickMinor.Active <> 0) Then FILLFLAG = True
                             If (FILLFLAG = True) Then
-                                Call LineRenderer.DrawAxisPart(9, e.Axis(1), e.Meta, gr)
+                                Call LineRenderer.DrawAxisPart(9, plot.Axis(1), plot.Meta, gr)
                             End If
 
                         Case 3 '   Grid Lines
                             FILLFLAG = False
-                            If (e.Axis(0).GridMajor.Active <> 0) Then FILLFLAG = True
-                            If (e.Axis(0).GridMinor.Active <> 0) Then FILLFLAG = True
+                            If (plot.Axis(0).GridMajor.Active <> 0) Then FILLFLAG = True
+                            If (plot.Axis(0).GridMinor.Active <> 0) Then FILLFLAG = True
                             If (FILLFLAG = True) Then
-                                Call LineRenderer.DrawAxisPart(3, e.Axis(0), e.Meta, gr)
+                                Call LineRenderer.DrawAxisPart(3, plot.Axis(0), plot.Meta, gr)
                             End If
                             '
                             If (FILLFLAG = False) Then
-                                If (e.Axis(1).GridMajor.Active <> 0) Then FILLFLAG = True
-                                If (e.Axis(1).GridMinor.Active <> 0) Then FILLFLAG = True
+                                If (plot.Axis(1).GridMajor.Active <> 0) Then FILLFLAG = True
+                                If (plot.Axis(1).GridMinor.Active <> 0) Then FILLFLAG = True
                                 If (FILLFLAG = True) Then
-                                    Call LineRenderer.DrawAxisPart(3, e.Axis(1), e.Meta, gr)
+                                    Call LineRenderer.DrawAxisPart(3, plot.Axis(1), plot.Meta, gr)
                                 End If
                             End If
 
-                            With e
+                            With plot
                                 Call LineRenderer.DrawExtraLines(5, .Meta, .NumExtraLines, .ExtraLines, .ExtraLineAddEnds, .Axis(0), .Axis(2), gr)
                             End With
 
                         Case 44 'Lines
-                            If (e.NumLines > 0) Then
-                                Call LineRenderer.DrawActiveLines(False, e.NumLines, e.Line, e.Meta, e.Axis(0), e.Axis(2), gr)
+                            If (plot.NumLines > 0) Then
+                                Call LineRenderer.DrawActiveLines(False, plot.NumLines, plot.Line, plot.Meta, plot.Axis(0), plot.Axis(2), gr)
                             End If
 
                         Case 45 'Line Labels and Arrows
-                            If (e.ExtraSymbols.NumRefs > 0) Then
-                                ChartHelpers.DrawExtraSymbols(e, gr)
+                            If (plot.ExtraSymbols.NumRefs > 0) Then
+                                ChartHelpers.DrawExtraSymbols(plot, gr)
                             End If
 
                         Case 37  'Symbols
-                            If (d.SPL.RadiusVar > 0) Then
-                                If ((e.PlotData.ZMax - e.PlotData.ZMin) = 0.0#) Then
-                                    e.PlotData.ZMax = 0.0#
-                                    e.PlotData.ZMin = 100.0#
+                            If (plotIn.SPL.RadiusVar > 0) Then
+                                If ((plot.PlotData.ZMax - plot.PlotData.ZMin) = 0.0#) Then
+                                    plot.PlotData.ZMax = 0.0#
+                                    plot.PlotData.ZMin = 100.0#
                                 Else
                                     ' Maps the Z range linearly onto the radius percentage range.
                                     ' Example: Z from 10 to 30 with percentages 50 to 150 gives
                                     ' Slope 5 and Intercept 0, so Z = 20 draws at 100.
-                                    Slope = (e.Symbols.RadiusPctMax - e.Symbols.RadiusPctMin) / (e.PlotData.ZMax - e.PlotData.ZMin)
-                                    Intercept = e.Symbols.RadiusPctMin - (Slope * e.PlotData.ZMin)
+                                    Slope = (plot.Symbols.RadiusPctMax - plot.Symbols.RadiusPctMin) / (plot.PlotData.ZMax - plot.PlotData.ZMin)
+                                    Intercept = plot.Symbols.RadiusPctMin - (Slope * plot.PlotData.ZMin)
                                 End If
                             End If
 
-                            If (e.Symbols.ShowSymbols = 1) Then
+                            If (plot.Symbols.ShowSymbols = 1) Then
 
-                                For GroupNum = 1 To e.PlotData.NumGroups
+                                For GroupNum = 1 To plot.PlotData.NumGroups
                                     With RL.Series(0).Groups(GroupNum)
                                         For N = 1 To .validRowsCount
                                             FILLFLAG = True
                                             ' Points outside the current X or Y axis limits are
                                             ' skipped, so no symbol is drawn beyond the plot
                                             ' frame.
-                                            If (AxisRangeCalculator.IsWithin(.predictedSums(N), e.Axis(3).Ref.Minimum, e.Axis(3).Ref.Maximum) = False) Then FILLFLAG = False
-                                            If (AxisRangeCalculator.IsWithin(.YValues(N), e.Axis(0).Ref.Minimum, e.Axis(0).Ref.Maximum) = False) Then FILLFLAG = False
+                                            If (AxisRangeCalculator.IsWithin(.predictedSums(N), plot.Axis(3).Ref.Minimum, plot.Axis(3).Ref.Maximum) = False) Then FILLFLAG = False
+                                            If (AxisRangeCalculator.IsWithin(.YValues(N), plot.Axis(0).Ref.Minimum, plot.Axis(0).Ref.Maximum) = False) Then FILLFLAG = False
 
                                             If (FILLFLAG = True) Then
                                                 ' X uses Axis(2) while the range test above uses
                                                 ' Axis(3). Both were given the same translation, so
                                                 ' the two stay consistent.
-                                                Xp = AxisGeometry.ToPixel(.predictedSums(N), .predictedSums(N), e.Axis(2).Intercept, e.Axis(2).Slope)
+                                                Xp = AxisGeometry.ToPixel(.predictedSums(N), .predictedSums(N), plot.Axis(2).Intercept, plot.Axis(2).Slope)
 
-                                                Yp = AxisGeometry.ToPixel(.YValues(N), .YValues(N), e.Axis(0).Intercept, e.Axis(0).Slope)
+                                                Yp = AxisGeometry.ToPixel(.YValues(N), .YValues(N), plot.Axis(0).Intercept, plot.Axis(0).Slope)
 
-                                                If (d.SPL.RadiusVar > 0) Then
+                                                If (plotIn.SPL.RadiusVar > 0) Then
                                                     If (Not (.ZValues(N) = -1.7E+308)) Then
                                                         ' CInt rounds half to even. Points without a Z value
                                                         ' fall back to the default size of 100.
@@ -1348,10 +1348,10 @@ Partial Module BootstrapModule
                                                     PtXSize = 100
                                                 End If
 
-                                                Call LineRenderer.DrawSymbol(LineRenderer.GetCurrentSymbol(GroupNum, e.Symbols), Xp, Yp, PtXSize, gr)
+                                                Call LineRenderer.DrawSymbol(LineRenderer.GetCurrentSymbol(GroupNum, plot.Symbols), Xp, Yp, PtXSize, gr)
 
-                                                If (d.SPL.DataLabelVar > 0) Then
-                                                    Sym = LineRenderer.GetCurrentSymbol(GroupNum, e.Symbols)
+                                                If (plotIn.SPL.DataLabelVar > 0) Then
+                                                    Sym = LineRenderer.GetCurrentSymbol(GroupNum, plot.Symbols)
                                                     SHAP = Sym.Shape.Value
                                                     ' Shape -1000 makes DrawSymbol draw the label text
                                                     ' instead of a shape.
@@ -1376,48 +1376,48 @@ Partial Module BootstrapModule
                         Case 24  'Data Bar Plotting
                             FILLFLAG = False
 
-                            If (e.DataBar(0).Active <> 0) Then FILLFLAG = True
-                            If (e.DataBar(1).Active <> 0) Then FILLFLAG = True
-                            If (e.DataBar(2).Active <> 0) Then FILLFLAG = True
-                            If (e.DataBar(3).Active <> 0) Then FILLFLAG = True
+                            If (plot.DataBar(0).Active <> 0) Then FILLFLAG = True
+                            If (plot.DataBar(1).Active <> 0) Then FILLFLAG = True
+                            If (plot.DataBar(2).Active <> 0) Then FILLFLAG = True
+                            If (plot.DataBar(3).Active <> 0) Then FILLFLAG = True
                             If (FILLFLAG = True) Then
                                 ' J is passed so the renderer knows whether bars, lines or ticks
                                 ' are requested.
-                                Call RenderScatterPlot(J, PlotArray, e, gr, g)
+                                Call RenderScatterPlot(J, PlotArray, plot, gr, worker)
                             End If
 
                         Case 25  'Data Line Plotting
                             FILLFLAG = False
-                            If (e.DataLine(0).Active <> 0) Then FILLFLAG = True
-                            If (e.DataLine(1).Active <> 0) Then FILLFLAG = True
-                            If (e.DataLine(2).Active <> 0) Then FILLFLAG = True
-                            If (e.DataLine(3).Active <> 0) Then FILLFLAG = True
+                            If (plot.DataLine(0).Active <> 0) Then FILLFLAG = True
+                            If (plot.DataLine(1).Active <> 0) Then FILLFLAG = True
+                            If (plot.DataLine(2).Active <> 0) Then FILLFLAG = True
+                            If (plot.DataLine(3).Active <> 0) Then FILLFLAG = True
 
                             If (FILLFLAG = True) Then
-                                Call RenderScatterPlot(J, PlotArray, e, gr, g)
+                                Call RenderScatterPlot(J, PlotArray, plot, gr, worker)
                             End If
 
                         Case 26  'Data Tick Plotting
                             FILLFLAG = False
-                            If (e.DataTick(0).Active <> 0) Then FILLFLAG = True
-                            If (e.DataTick(1).Active <> 0) Then FILLFLAG = True
-                            If (e.DataTick(2).Active <> 0) Then FILLFLAG = True
-                            If (e.DataTick(3).Active <> 0) Then FILLFLAG = True
+                            If (plot.DataTick(0).Active <> 0) Then FILLFLAG = True
+                            If (plot.DataTick(1).Active <> 0) Then FILLFLAG = True
+                            If (plot.DataTick(2).Active <> 0) Then FILLFLAG = True
+                            If (plot.DataTick(3).Active <> 0) Then FILLFLAG = True
 
                             If (FILLFLAG = True) Then
-                                Call RenderScatterPlot(J, PlotArray, e, gr, g)
+                                Call RenderScatterPlot(J, PlotArray, plot, gr, worker)
                             End If
 
                         Case 27  'Residual Line Plotting
-                            If (e.ResidLine.Active <> 0) Then
-                                For GroupNum = 1 To e.PlotData.NumGroups
-                                    If (e.GroupCount(GroupNum) > 0) Then
-                                        LineFmt = LineRenderer.GetLineFormat(GroupNum, e.ResidLine.Line, e.Symbols)
-                                        With RL.Series(e.ResidLine.ID).Groups(GroupNum)
+                            If (plot.ResidLine.Active <> 0) Then
+                                For GroupNum = 1 To plot.PlotData.NumGroups
+                                    If (plot.GroupCount(GroupNum) > 0) Then
+                                        LineFmt = LineRenderer.GetLineFormat(GroupNum, plot.ResidLine.Line, plot.Symbols)
+                                        With RL.Series(plot.ResidLine.ID).Groups(GroupNum)
                                             For K = 1 To .validRowsCount
                                                 ' Each segment runs vertically at the point's X,
                                                 ' from the observed Y to the predicted Y.
-                                                Call LineRenderer.DrawResidualSegment(.predictedSums(K), .predictedSums(K), .YValues(K), .Y2Values(K), LineFmt, e.Meta, gr)
+                                                Call LineRenderer.DrawResidualSegment(.predictedSums(K), .predictedSums(K), .YValues(K), .Y2Values(K), LineFmt, plot.Meta, gr)
                                             Next K
                                         End With
                                     End If
@@ -1425,29 +1425,29 @@ Partial Module BootstrapModule
                             End If
 
                         Case 28 'Regression Line Plotting
-                            If (e.RegLine.Active <> 0) Then
-                                For GroupNum = 1 To e.PlotData.NumGroups
-                                    If (e.GroupCount(GroupNum) > 0) Then
-                                        With RL.Series(e.RegLine.ID).Groups(GroupNum)
+                            If (plot.RegLine.Active <> 0) Then
+                                For GroupNum = 1 To plot.PlotData.NumGroups
+                                    If (plot.GroupCount(GroupNum) > 0) Then
+                                        With RL.Series(plot.RegLine.ID).Groups(GroupNum)
                                             ' Regression and its fill share series 1, so the fill
                                             ' below follows exactly this curve.
-                                            Call LineRenderer.DrawCurveWithArrows(1, .validRowsCount, .predictedSums, .YValues, LineRenderer.GetLineFormat(GroupNum, e.RegLine.Line, e.Symbols), e.Meta, gr)
+                                            Call LineRenderer.DrawCurveWithArrows(1, .validRowsCount, .predictedSums, .YValues, LineRenderer.GetLineFormat(GroupNum, plot.RegLine.Line, plot.Symbols), plot.Meta, gr)
                                         End With
                                     End If
                                 Next GroupNum
                             End If
 
                         Case 12 'Regression Line Fill Plotting
-                            If (e.RegFill.Active <> 0) Then
-                                For GroupNum = 1 To e.PlotData.NumGroups
-                                    If (e.GroupCount(GroupNum) > 0) Then
-                                        With RL.Series(e.RegLine.ID).Groups(GroupNum)
-                                            Call LineRenderer.ClipPolygonToAxis(e.RegFill.FillDirection, .validRowsCount, .predictedSums, .YValues, LineRenderer.GetFillFormat(GroupNum, e.RegFill, e.RegLine.Line, e.Symbols), e.Meta, gr)
+                            If (plot.RegFill.Active <> 0) Then
+                                For GroupNum = 1 To plot.PlotData.NumGroups
+                                    If (plot.GroupCount(GroupNum) > 0) Then
+                                        With RL.Series(plot.RegLine.ID).Groups(GroupNum)
+                                            Call LineRenderer.ClipPolygonToAxis(plot.RegFill.FillDirection, .validRowsCount, .predictedSums, .YValues, LineRenderer.GetFillFormat(GroupNum, plot.RegFill, plot.RegLine.Line, plot.Symbols), plot.Meta, gr)
                                         End With
                                     End If
                                 Next GroupNum
 
-                                If (g.CancellationPending = True) Then
+                                If (worker.CancellationPending = True) Then
                                     Exit Sub
                                 End If
                             End If
@@ -1456,17 +1456,17 @@ Partial Module BootstrapModule
                             ' NoCI = 0 yields a Boolean, and And with an Integer turns True into
                             ' -1 (all bits set), so the test keeps the Active value when NoCI is 0
                             ' and becomes 0 otherwise.
-                            If ((e.ConfidenceIndividual.Active And (d.SPL.CF.FPT.NoCI = 0)) <> 0) Then
-                                For GroupNum = 1 To RL.Series(e.ConfidenceIndividual.ID).NumGroups
-                                    If (e.GroupCount(GroupNum) > 0) Then
-                                        With RL.Series(e.ConfidenceIndividual.ID).Groups(GroupNum)
-                                            Call LineRenderer.DrawCurveWithArrows(1, .validRowsCount, .predictedSums, .YValues, LineRenderer.GetLineFormat(GroupNum, e.ConfidenceIndividual.Line, e.Symbols), e.Meta, gr)
-                                            Call LineRenderer.DrawCurveWithArrows(1, .validRowsCount, .predictedSums, .Y2Values, LineRenderer.GetLineFormat(GroupNum, e.ConfidenceIndividual.Line, e.Symbols), e.Meta, gr)
+                            If ((plot.ConfidenceIndividual.Active And (plotIn.SPL.CF.FPT.NoCI = 0)) <> 0) Then
+                                For GroupNum = 1 To RL.Series(plot.ConfidenceIndividual.ID).NumGroups
+                                    If (plot.GroupCount(GroupNum) > 0) Then
+                                        With RL.Series(plot.ConfidenceIndividual.ID).Groups(GroupNum)
+                                            Call LineRenderer.DrawCurveWithArrows(1, .validRowsCount, .predictedSums, .YValues, LineRenderer.GetLineFormat(GroupNum, plot.ConfidenceIndividual.Line, plot.Symbols), plot.Meta, gr)
+                                            Call LineRenderer.DrawCurveWithArrows(1, .validRowsCount, .predictedSums, .Y2Values, LineRenderer.GetLineFormat(GroupNum, plot.ConfidenceIndividual.Line, plot.Symbols), plot.Meta, gr)
                                         End With
                                     End If
                                 Next GroupNum
 
-                                If (g.CancellationPending = True) Then
+                                If (worker.CancellationPending = True) Then
                                     Exit Sub
                                 End If
                             End If
@@ -1474,41 +1474,41 @@ Partial Module BootstrapModule
                         Case 15  'Confidence Level Indicator Fill Plotting
                             ' Same Integer-And-Boolean test as the confidence lines: True becomes
                             ' -1, so the Active value passes through only when NoCI is 0.
-                            If ((e.CLIndFill.Active And (d.SPL.CF.FPT.NoCI = 0)) <> 0) Then
+                            If ((plot.CLIndFill.Active And (plotIn.SPL.CF.FPT.NoCI = 0)) <> 0) Then
                                 ' CLIndFill shares the confidence series ID, so the band fills
                                 ' between the limits drawn by the confidence lines.
-                                For GroupNum = 1 To RL.Series(e.CLIndFill.ID).NumGroups
-                                    If (e.GroupCount(GroupNum) > 0) Then
-                                        With RL.Series(e.CLIndFill.ID).Groups(GroupNum)
-                                            Call LineRenderer.DrawBand(.validRowsCount, .predictedSums, .YValues, .Y2Values, LineRenderer.GetFillFormat(GroupNum, e.CLIndFill, e.ConfidenceIndividual.Line, e.Symbols), e.Meta, gr)
+                                For GroupNum = 1 To RL.Series(plot.CLIndFill.ID).NumGroups
+                                    If (plot.GroupCount(GroupNum) > 0) Then
+                                        With RL.Series(plot.CLIndFill.ID).Groups(GroupNum)
+                                            Call LineRenderer.DrawBand(.validRowsCount, .predictedSums, .YValues, .Y2Values, LineRenderer.GetFillFormat(GroupNum, plot.CLIndFill, plot.ConfidenceIndividual.Line, plot.Symbols), plot.Meta, gr)
                                         End With
                                     End If
                                 Next GroupNum
 
-                                If (g.CancellationPending = True) Then
+                                If (worker.CancellationPending = True) Then
                                     Exit Sub
                                 End If
                             End If
 
                         Case 38 ' Mean Line (Vertical)
-                            If (e.MeanLineVert.Active <> 0) Then
-                                For GroupNum = 1 To e.PlotData.NumGroups
-                                    If (e.GroupCount(GroupNum) > 0) Then
+                            If (plot.MeanLineVert.Active <> 0) Then
+                                For GroupNum = 1 To plot.PlotData.NumGroups
+                                    If (plot.GroupCount(GroupNum) > 0) Then
                                         ' Mean lines read PAR, so a group needs at least one
                                         ' contributing point.
                                         If (PAR(GroupNum).Count > 0) Then
-                                            Call LineRenderer.DrawReferenceLine(0, GroupNum, PAR(GroupNum), e.MeanLineVert, e.Meta, e.Axis(2), e.Symbols, gr)
+                                            Call LineRenderer.DrawReferenceLine(0, GroupNum, PAR(GroupNum), plot.MeanLineVert, plot.Meta, plot.Axis(2), plot.Symbols, gr)
                                         End If
                                     End If
                                 Next GroupNum
                             End If
 
                         Case 39 ' Mean Line (Horizontal)
-                            If (e.MeanLineHort.Active <> 0) Then
-                                For GroupNum = 1 To e.PlotData.NumGroups
-                                    If (e.GroupCount(GroupNum) > 0) Then
+                            If (plot.MeanLineHort.Active <> 0) Then
+                                For GroupNum = 1 To plot.PlotData.NumGroups
+                                    If (plot.GroupCount(GroupNum) > 0) Then
                                         If (PAR(GroupNum).Count > 0) Then
-                                            Call LineRenderer.DrawReferenceLine(1, GroupNum, PAR(GroupNum), e.MeanLineHort, e.Meta, e.Axis(0), e.Symbols, gr)
+                                            Call LineRenderer.DrawReferenceLine(1, GroupNum, PAR(GroupNum), plot.MeanLineHort, plot.Meta, plot.Axis(0), plot.Symbols, gr)
                                         End If
                                     End If
                                 Next GroupNum
@@ -1516,33 +1516,33 @@ Partial Module BootstrapModule
 
                             '******************************************************************
                         Case 41 'Loess Line Plotting
-                            If (e.Loess.Active <> 0) Then
-                                For GroupNum = 1 To RL.Series(e.Loess.ID).NumGroups
-                                    If (e.GroupCount(GroupNum) > 0) Then
-                                        With RL.Series(e.Loess.ID).Groups(GroupNum)
-                                            Call LineRenderer.DrawCurveWithArrows(1, .validRowsCount, .predictedSums, .YValues, LineRenderer.GetLineFormat(GroupNum, e.Loess.Line, e.Symbols), e.Meta, gr)
+                            If (plot.Loess.Active <> 0) Then
+                                For GroupNum = 1 To RL.Series(plot.Loess.ID).NumGroups
+                                    If (plot.GroupCount(GroupNum) > 0) Then
+                                        With RL.Series(plot.Loess.ID).Groups(GroupNum)
+                                            Call LineRenderer.DrawCurveWithArrows(1, .validRowsCount, .predictedSums, .YValues, LineRenderer.GetLineFormat(GroupNum, plot.Loess.Line, plot.Symbols), plot.Meta, gr)
                                         End With
                                     End If
                                 Next GroupNum
 
-                                If (g.CancellationPending = True) Then
+                                If (worker.CancellationPending = True) Then
                                     Exit Sub
                                 End If
                             End If
 
                         Case 18 'Loess Line Fill Plotting
-                            If (e.LoessFill.Active <> 0) Then
+                            If (plot.LoessFill.Active <> 0) Then
                                 ' The loess fill reuses the loess line's series. LoessFill has no
                                 ' ID of its own.
-                                For GroupNum = 1 To RL.Series(e.Loess.ID).NumGroups
-                                    If (e.GroupCount(GroupNum) > 0) Then
-                                        With RL.Series(e.Loess.ID).Groups(GroupNum)
-                                            Call LineRenderer.ClipPolygonToAxis(e.LoessFill.FillDirection, .validRowsCount, .predictedSums, .YValues, LineRenderer.GetFillFormat(GroupNum, e.LoessFill, e.Loess.Line, e.Symbols), e.Meta, gr)
+                                For GroupNum = 1 To RL.Series(plot.Loess.ID).NumGroups
+                                    If (plot.GroupCount(GroupNum) > 0) Then
+                                        With RL.Series(plot.Loess.ID).Groups(GroupNum)
+                                            Call LineRenderer.ClipPolygonToAxis(plot.LoessFill.FillDirection, .validRowsCount, .predictedSums, .YValues, LineRenderer.GetFillFormat(GroupNum, plot.LoessFill, plot.Loess.Line, plot.Symbols), plot.Meta, gr)
                                         End With
                                     End If
                                 Next GroupNum
 
-                                If (g.CancellationPending = True) Then
+                                If (worker.CancellationPending = True) Then
                                     Exit Sub
                                 End If
                             End If
@@ -1550,91 +1550,91 @@ Partial Module BootstrapModule
 
                             '******************************************************************
                         Case 43 'Spline Interpolation Line Plot
-                            If (e.Spline.Active <> 0) Then
-                                For GroupNum = 1 To RL.Series(e.Spline.ID).NumGroups
-                                    If (e.GroupCount(GroupNum) > 0) Then
-                                        With RL.Series(e.Spline.ID).Groups(GroupNum)
-                                            Call LineRenderer.DrawCurveWithArrows(1, .validRowsCount, .predictedSums, .YValues, LineRenderer.GetLineFormat(GroupNum, e.Spline.Line, e.Symbols), e.Meta, gr)
+                            If (plot.Spline.Active <> 0) Then
+                                For GroupNum = 1 To RL.Series(plot.Spline.ID).NumGroups
+                                    If (plot.GroupCount(GroupNum) > 0) Then
+                                        With RL.Series(plot.Spline.ID).Groups(GroupNum)
+                                            Call LineRenderer.DrawCurveWithArrows(1, .validRowsCount, .predictedSums, .YValues, LineRenderer.GetLineFormat(GroupNum, plot.Spline.Line, plot.Symbols), plot.Meta, gr)
                                         End With
                                     End If
                                 Next GroupNum
 
-                                If (g.CancellationPending = True) Then
+                                If (worker.CancellationPending = True) Then
                                     Exit Sub
                                 End If
                             End If
 
                         Case 20 'Spline Interpolation Line Fill Plot
-                            If (e.SplineFill.Active <> 0) Then
+                            If (plot.SplineFill.Active <> 0) Then
                                 ' The spline fill reuses the spline line's series. SplineFill has
                                 ' no ID of its own.
-                                For GroupNum = 1 To RL.Series(e.Spline.ID).NumGroups
-                                    If (e.GroupCount(GroupNum) > 0) Then
-                                        With RL.Series(e.Spline.ID).Groups(GroupNum)
-                                            Call LineRenderer.ClipPolygonToAxis(e.SplineFill.FillDirection, .validRowsCount, .predictedSums, .YValues, LineRenderer.GetFillFormat(GroupNum, e.SplineFill, e.Spline.Line, e.Symbols), e.Meta, gr)
+                                For GroupNum = 1 To RL.Series(plot.Spline.ID).NumGroups
+                                    If (plot.GroupCount(GroupNum) > 0) Then
+                                        With RL.Series(plot.Spline.ID).Groups(GroupNum)
+                                            Call LineRenderer.ClipPolygonToAxis(plot.SplineFill.FillDirection, .validRowsCount, .predictedSums, .YValues, LineRenderer.GetFillFormat(GroupNum, plot.SplineFill, plot.Spline.Line, plot.Symbols), plot.Meta, gr)
                                         End With
                                     End If
                                 Next GroupNum
 
-                                If (g.CancellationPending = True) Then
+                                If (worker.CancellationPending = True) Then
                                     Exit Sub
                                 End If
                             End If
                             '******************************************************************
 
                         Case 23 'Connect Points Line Plotting
-                            If (e.ConnLine.Active <> 0) Then
-                                For GroupNum = 1 To RL.Series(e.ConnLine.ID).NumGroups
-                                    If (e.GroupCount(GroupNum) > 0) Then
-                                        With RL.Series(e.ConnLine.ID).Groups(GroupNum)
-                                            Call LineRenderer.DrawCurveWithArrows(1, .validRowsCount, .predictedSums, .YValues, LineRenderer.GetLineFormat(GroupNum, e.ConnLine.Line, e.Symbols), e.Meta, gr)
+                            If (plot.ConnLine.Active <> 0) Then
+                                For GroupNum = 1 To RL.Series(plot.ConnLine.ID).NumGroups
+                                    If (plot.GroupCount(GroupNum) > 0) Then
+                                        With RL.Series(plot.ConnLine.ID).Groups(GroupNum)
+                                            Call LineRenderer.DrawCurveWithArrows(1, .validRowsCount, .predictedSums, .YValues, LineRenderer.GetLineFormat(GroupNum, plot.ConnLine.Line, plot.Symbols), plot.Meta, gr)
                                         End With
                                     End If
                                 Next GroupNum
 
-                                If (g.CancellationPending = True) Then
+                                If (worker.CancellationPending = True) Then
                                     Exit Sub
                                 End If
                             End If
 
                         Case 11 'Connect Points Line Fill Plotting
-                            If (e.ConnFill.Active <> 0) Then
+                            If (plot.ConnFill.Active <> 0) Then
                                 ' The connect-points fill reuses ConnLine's sorted series, so it
                                 ' follows the same point order.
-                                For GroupNum = 1 To RL.Series(e.ConnLine.ID).NumGroups
-                                    If (e.GroupCount(GroupNum) > 0) Then
-                                        With RL.Series(e.ConnLine.ID).Groups(GroupNum)
-                                            Call LineRenderer.ClipPolygonToAxis(e.ConnFill.FillDirection, .validRowsCount, .predictedSums, .YValues, LineRenderer.GetFillFormat(GroupNum, e.ConnFill, e.ConnLine.Line, e.Symbols), e.Meta, gr)
+                                For GroupNum = 1 To RL.Series(plot.ConnLine.ID).NumGroups
+                                    If (plot.GroupCount(GroupNum) > 0) Then
+                                        With RL.Series(plot.ConnLine.ID).Groups(GroupNum)
+                                            Call LineRenderer.ClipPolygonToAxis(plot.ConnFill.FillDirection, .validRowsCount, .predictedSums, .YValues, LineRenderer.GetFillFormat(GroupNum, plot.ConnFill, plot.ConnLine.Line, plot.Symbols), plot.Meta, gr)
                                         End With
                                     End If
                                 Next GroupNum
 
-                                If (g.CancellationPending = True) Then
+                                If (worker.CancellationPending = True) Then
                                     Exit Sub
                                 End If
                             End If
 
                         Case 0  'Title Placement
-                            Call ChartHelpers.PlaceTitle(e.Meta.AxisLoc(0), e.Meta.AxisLoc(1), e.Meta.iPlot(0), e.Meta.iPlot(1), e.Meta.Title1(2), 2, e.Labs.Title1(2), gr)
-                            Call ChartHelpers.PlaceTitle(e.Meta.AxisLoc(0), e.Meta.AxisLoc(1), e.Meta.iPlot(0), e.Meta.iPlot(1), e.Meta.Title2(2), 2, e.Labs.Title2(2), gr)
-                            Call ChartHelpers.PlaceTitle(e.Meta.AxisLoc(0), e.Meta.AxisLoc(1), e.Meta.iPlot(0), e.Meta.iPlot(1), e.Meta.Title1(3), 3, e.Labs.Title1(3), gr)
-                            Call ChartHelpers.PlaceTitle(e.Meta.AxisLoc(0), e.Meta.AxisLoc(1), e.Meta.iPlot(0), e.Meta.iPlot(1), e.Meta.Title2(3), 3, e.Labs.Title2(3), gr)
-                            Call ChartHelpers.DrawTitle(e.Meta.Title1(0), e.Meta.AxisLoc(2), e.Meta.AxisLoc(3), 0, e.Labs.Title1(0), gr)
-                            Call ChartHelpers.DrawTitle(e.Meta.Title2(0), e.Meta.AxisLoc(2), e.Meta.AxisLoc(3), 0, e.Labs.Title2(0), gr)
-                            Call ChartHelpers.DrawTitle(e.Meta.Title1(1), e.Meta.AxisLoc(2), e.Meta.AxisLoc(3), 1, e.Labs.Title1(1), gr)
-                            Call ChartHelpers.DrawTitle(e.Meta.Title2(1), e.Meta.AxisLoc(2), e.Meta.AxisLoc(3), 1, e.Labs.Title2(1), gr)
+                            Call ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(2), 2, plot.Labs.Title1(2), gr)
+                            Call ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(2), 2, plot.Labs.Title2(2), gr)
+                            Call ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title1(3), 3, plot.Labs.Title1(3), gr)
+                            Call ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.iPlot(0), plot.Meta.iPlot(1), plot.Meta.Title2(3), 3, plot.Labs.Title2(3), gr)
+                            Call ChartHelpers.DrawTitle(plot.Meta.Title1(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Labs.Title1(0), gr)
+                            Call ChartHelpers.DrawTitle(plot.Meta.Title2(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Labs.Title2(0), gr)
+                            Call ChartHelpers.DrawTitle(plot.Meta.Title1(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Labs.Title1(1), gr)
+                            Call ChartHelpers.DrawTitle(plot.Meta.Title2(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Labs.Title2(1), gr)
 
                         Case 1  'Axis Label Placement
-                            Call ChartHelpers.PlaceTitle(e.Meta.AxisLoc(0), e.Meta.AxisLoc(1), e.Meta.AxisLoc(0), e.Meta.AxisLoc(1), e.Meta.AxisLabelLoc(2), 2, e.Axis(2).Label, gr)
-                            Call ChartHelpers.PlaceTitle(e.Meta.AxisLoc(0), e.Meta.AxisLoc(1), e.Meta.AxisLoc(0), e.Meta.AxisLoc(1), e.Meta.AxisLabelLoc(3), 3, e.Axis(3).Label, gr)
-                            Call ChartHelpers.DrawTitle(e.Meta.AxisLabelLoc(0), e.Meta.AxisLoc(2), e.Meta.AxisLoc(3), 0, e.Axis(0).Label, gr)
-                            Call ChartHelpers.DrawTitle(e.Meta.AxisLabelLoc(1), e.Meta.AxisLoc(2), e.Meta.AxisLoc(3), 1, e.Axis(1).Label, gr)
+                            Call ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.AxisLabelLoc(2), 2, plot.Axis(2).Label, gr)
+                            Call ChartHelpers.PlaceTitle(plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.AxisLoc(0), plot.Meta.AxisLoc(1), plot.Meta.AxisLabelLoc(3), 3, plot.Axis(3).Label, gr)
+                            Call ChartHelpers.DrawTitle(plot.Meta.AxisLabelLoc(0), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 0, plot.Axis(0).Label, gr)
+                            Call ChartHelpers.DrawTitle(plot.Meta.AxisLabelLoc(1), plot.Meta.AxisLoc(2), plot.Meta.AxisLoc(3), 1, plot.Axis(1).Label, gr)
 
                         Case 46 ' Comments Placement/Print
-                            For K = 1 To e.Labs.NumComments
+                            For K = 1 To plot.Labs.NumComments
                                 ' Reset before each comment.
                                 FILLFLAG = False
-                                Call LineRenderer.DrawValueLabel(FILLFLAG, e.Labs.Comments(K), e.Axis(0), e.Axis(3), e.Meta, gr)
+                                Call LineRenderer.DrawValueLabel(FILLFLAG, plot.Labs.Comments(K), plot.Axis(0), plot.Axis(3), plot.Meta, gr)
                             Next K
                     End Select
                 Next
@@ -1643,26 +1643,26 @@ Partial Module BootstrapModule
 
 
         '   Graph is Plotted / Cleanup
-        Call ChartHelpers.ClearLabelText(e.Axis(2).Label)
-        Call ChartHelpers.ClearLabelText(e.Axis(3).Label)
-        Call ChartHelpers.ClearLabelText(e.Axis(0).Label)
-        Call ChartHelpers.ClearLabelText(e.Axis(1).Label)
-        Call ChartHelpers.ClearLabelText(e.Labs.Title1(2))
-        Call ChartHelpers.ClearLabelText(e.Labs.Title2(2))
-        Call ChartHelpers.ClearLabelText(e.Labs.Title1(3))
-        Call ChartHelpers.ClearLabelText(e.Labs.Title2(3))
-        Call ChartHelpers.ClearLabelText(e.Labs.Title1(0))
-        Call ChartHelpers.ClearLabelText(e.Labs.Title2(0))
-        Call ChartHelpers.ClearLabelText(e.Labs.Title1(1))
-        Call ChartHelpers.ClearLabelText(e.Labs.Title2(1))
+        Call ChartHelpers.ClearLabelText(plot.Axis(2).Label)
+        Call ChartHelpers.ClearLabelText(plot.Axis(3).Label)
+        Call ChartHelpers.ClearLabelText(plot.Axis(0).Label)
+        Call ChartHelpers.ClearLabelText(plot.Axis(1).Label)
+        Call ChartHelpers.ClearLabelText(plot.Labs.Title1(2))
+        Call ChartHelpers.ClearLabelText(plot.Labs.Title2(2))
+        Call ChartHelpers.ClearLabelText(plot.Labs.Title1(3))
+        Call ChartHelpers.ClearLabelText(plot.Labs.Title2(3))
+        Call ChartHelpers.ClearLabelText(plot.Labs.Title1(0))
+        Call ChartHelpers.ClearLabelText(plot.Labs.Title2(0))
+        Call ChartHelpers.ClearLabelText(plot.Labs.Title1(1))
+        Call ChartHelpers.ClearLabelText(plot.Labs.Title2(1))
 
         Dim M As Integer
-        For M = 1 To e.Labs.NumComments
-            Call ChartHelpers.ClearLabelText(e.Labs.Comments(M))
+        For M = 1 To plot.Labs.NumComments
+            Call ChartHelpers.ClearLabelText(plot.Labs.Comments(M))
         Next M
 
-        Call ChartHelpers.ClearLabelText(e.Legend.Label)
-        Call ChartHelpers.ClearLabelText(e.Legend.Label2)
+        Call ChartHelpers.ClearLabelText(plot.Legend.Label)
+        Call ChartHelpers.ClearLabelText(plot.Legend.Label2)
     End Sub
 End Module
 End Namespace
