@@ -196,53 +196,53 @@ For L As Integer = 1 To plot.MaxDataIndex
 End Sub
 
     Private Sub RescaleLineData(ByRef plot As QCPlotType, ByRef lineData() As QCPlotLineDataType)
-        Dim g As Double, i As Double, j As Double, m As Double
-        Dim n As Double, o As Double
+        Dim dataXMax As Double, dataXMin As Double, axisXMax As Double, axisXMin As Double
+        Dim dataYMax As Double, dataYMin As Double
 
         ' -1.7E+308 marks a missing bound. In that case the axis minimum is the target and
         ' DataMinNice is the source.
         If plot.DataBounds.XMin <> -1.7E+308 Then
-            m = MathHelper.ScaleValue(plot.DataBounds.XMin, plot.Axis(3).Ref.Minimum)
-            i = plot.DataBounds.XMin
+            axisXMin = MathHelper.ScaleValue(plot.DataBounds.XMin, plot.Axis(3).Ref.Minimum)
+            dataXMin = plot.DataBounds.XMin
         Else
-            m = plot.Axis(3).Ref.Minimum
-            i = plot.Axis(3).Ref.DataMinNice
+            axisXMin = plot.Axis(3).Ref.Minimum
+            dataXMin = plot.Axis(3).Ref.DataMinNice
         End If
 
         If plot.DataBounds.XMax <> -1.7E+308 Then
-            j = MathHelper.ScaleValueUp(plot.DataBounds.XMax, plot.Axis(3).Ref.Maximum)
-            g = plot.DataBounds.XMax
+            axisXMax = MathHelper.ScaleValueUp(plot.DataBounds.XMax, plot.Axis(3).Ref.Maximum)
+            dataXMax = plot.DataBounds.XMax
         Else
-            j = plot.Axis(3).Ref.Maximum
-            g = plot.Axis(3).Ref.DataMaxNice
+            axisXMax = plot.Axis(3).Ref.Maximum
+            dataXMax = plot.Axis(3).Ref.DataMaxNice
         End If
 
-        Dim q As Double
-        Dim r As Double
+        Dim axisYMin As Double
+        Dim axisYMax As Double
         If plot.DataBounds.YMin <> -1.7E+308 Then
-            q = MathHelper.ScaleValue(plot.DataBounds.YMin, plot.Axis(0).Ref.Minimum)
-            o = plot.DataBounds.YMin
+            axisYMin = MathHelper.ScaleValue(plot.DataBounds.YMin, plot.Axis(0).Ref.Minimum)
+            dataYMin = plot.DataBounds.YMin
         Else
-            q = plot.Axis(0).Ref.Minimum
-            o = plot.Axis(0).Ref.DataMinNice
+            axisYMin = plot.Axis(0).Ref.Minimum
+            dataYMin = plot.Axis(0).Ref.DataMinNice
         End If
 
         If plot.DataBounds.YMax <> -1.7E+308 Then
-            r = MathHelper.ScaleValueUp(plot.DataBounds.YMax, plot.Axis(0).Ref.Maximum)
-            n = plot.DataBounds.YMax
+            axisYMax = MathHelper.ScaleValueUp(plot.DataBounds.YMax, plot.Axis(0).Ref.Maximum)
+            dataYMax = plot.DataBounds.YMax
         Else
-            r = plot.Axis(0).Ref.Maximum
-            n = plot.Axis(0).Ref.DataMaxNice
+            axisYMax = plot.Axis(0).Ref.Maximum
+            dataYMax = plot.Axis(0).Ref.DataMaxNice
         End If
 
-        ' Linear map from the data range [i, g] onto [m, j]. For example, i=2, g=12, m=0, j=20
-        ' gives s=2, and X=7 becomes (7-2)*2+0=10. If g equals i, the Double division gives
+        ' Linear map from the data range [dataXMin, dataXMax] onto [axisXMin, axisXMax]. For example, dataXMin=2, dataXMax=12, axisXMin=0, axisXMax=20
+        ' gives xScale=2, and X=7 becomes (7-2)*2+0=10. If dataXMax equals dataXMin, the Double division gives
         ' infinity or NaN rather than an exception.
-        Dim s As Double = (j - m) / (g - i)
-        Dim t As Double = (r - q) / (n - o)
-        ' Returns when both scale factors are 1 even if the offsets differ (m <> i or q <> o), so
+        Dim xScale As Double = (axisXMax - axisXMin) / (dataXMax - dataXMin)
+        Dim yScale As Double = (axisYMax - axisYMin) / (dataYMax - dataYMin)
+        ' Returns when both scale factors are 1 even if the offsets differ (axisXMin <> dataXMin or axisYMin <> dataYMin), so
         ' a range that is only shifted is left as it is.
-        If s = 1 And t = 1 Then Return
+        If xScale = 1 And yScale = 1 Then Return
         For L = 0 To plot.MaxDataIndex
             If plot.ActiveLines.Contains(L) Then
                 For P = 1 To plot.PD.NumGroups
@@ -250,10 +250,10 @@ End Sub
                         For K = 1 To .NumDataPoints
                             ' Missing values stay at the -1.7E+308 sentinel, so the drawing
                             ' routines can still skip them.
-                            If .XYData(K).X <> -1.7E+308 Then .XYData(K).X = (.XYData(K).X - i) * s + m
-                            If .XYData(K).Y <> -1.7E+308 Then .XYData(K).Y = (.XYData(K).Y - o) * t + q
-                            If .XYData(K).Lower <> -1.7E+308 Then .XYData(K).Lower = (.XYData(K).Lower - o) * t + q
-                            If .XYData(K).Upper <> -1.7E+308 Then .XYData(K).Upper = (.XYData(K).Upper - o) * t + q
+                            If .XYData(K).X <> -1.7E+308 Then .XYData(K).X = (.XYData(K).X - dataXMin) * xScale + axisXMin
+                            If .XYData(K).Y <> -1.7E+308 Then .XYData(K).Y = (.XYData(K).Y - dataYMin) * yScale + axisYMin
+                            If .XYData(K).Lower <> -1.7E+308 Then .XYData(K).Lower = (.XYData(K).Lower - dataYMin) * yScale + axisYMin
+                            If .XYData(K).Upper <> -1.7E+308 Then .XYData(K).Upper = (.XYData(K).Upper - dataYMin) * yScale + axisYMin
                         Next
                     End With
                 Next
@@ -304,49 +304,49 @@ End Sub
     End Sub
 
     Private Sub DrawLineGroups(ByRef lineData As QCPlotLineDataType, ByRef plotLine As ChartStructures.LinePlotLineType, ByRef meta As ChartStructures.MetaType, ByRef gr As System.Drawing.Graphics)
-        Dim m() As Double, n() As Double
+        Dim pointX() As Double, pointY() As Double
         Try
 
-            For j = 1 To lineData.NumGroups
+            For group = 1 To lineData.NumGroups
 
                 ' The arrays are filled from index 1, hence NumDataPoints+1 slots. Index 0 is left
                 ' unused.
-                ReDim m(lineData.Groups(j).NumDataPoints)
-                ReDim n(lineData.Groups(j).NumDataPoints)
-                Dim o As Integer = 0
+                ReDim pointX(lineData.Groups(group).NumDataPoints)
+                ReDim pointY(lineData.Groups(group).NumDataPoints)
+                Dim pointCount As Integer = 0
 
                 ' Points missing X or Y are dropped and the rest are compacted, so missing points
                 ' leave no holes in the arrays passed to the renderer.
-                For K = 1 To lineData.Groups(j).NumDataPoints
-                    With lineData.Groups(j).XYData(K)
+                For K = 1 To lineData.Groups(group).NumDataPoints
+                    With lineData.Groups(group).XYData(K)
                         If .X <> -1.7E+308 And .Y <> -1.7E+308 Then
 
-                            o = o + 1
+                            pointCount = pointCount + 1
 
-                            m(o) = .X
-                            n(o) = .Y
+                            pointX(pointCount) = .X
+                            pointY(pointCount) = .Y
                         End If
                     End With
 
                 Next
 
                 ' A group with no complete point draws nothing.
-                If o > 0 Then
+                If pointCount > 0 Then
                     ' Trimming makes the upper bound equal to the point count passed to the
                     ' renderer.
-                    ReDim Preserve m(o)
-                    ReDim Preserve n(o)
+                    ReDim Preserve pointX(pointCount)
+                    ReDim Preserve pointY(pointCount)
 
-                    Dim s As ChartStructures.LineStructure = LineRenderer.GetLineFormat(j, plotLine.PlotLine.Line)
+                    Dim lineFormat As ChartStructures.LineStructure = LineRenderer.GetLineFormat(group, plotLine.PlotLine.Line)
 
-                    LineRenderer.DrawCurveWithArrows(1, o, m, n, s, meta, gr)
+                    LineRenderer.DrawCurveWithArrows(1, pointCount, pointX, pointY, lineFormat, meta, gr)
 
                 End If
 
 
             Next
 
-            ReDim m(0), n(0)
+            ReDim pointX(0), pointY(0)
 
         Catch ex As Exception
 
@@ -355,33 +355,33 @@ End Sub
     End Sub
 
     Private Sub DrawBandLines(ByRef lineData As QCPlotLineDataType, ByRef plotLine As ChartStructures.LinePlotLineType, ByRef meta As ChartStructures.MetaType, ByRef gr As System.Drawing.Graphics, Optional ByVal showBand As Boolean = true)
-        Dim s() As Double, n() As Double, y() As Double, o() As Double
+        Dim upperX() As Double, lowerX() As Double, upperY() As Double, lowerY() As Double
         Try
 
-            For m = 1 To lineData.NumGroups
+            For group = 1 To lineData.NumGroups
 
-                ReDim s(lineData.Groups(m).NumDataPoints)
-                ReDim n(lineData.Groups(m).NumDataPoints)
-                ReDim y(lineData.Groups(m).NumDataPoints)
-                ReDim o(lineData.Groups(m).NumDataPoints)
-                Dim k As Integer = 0, r As Integer = 0
+                ReDim upperX(lineData.Groups(group).NumDataPoints)
+                ReDim lowerX(lineData.Groups(group).NumDataPoints)
+                ReDim upperY(lineData.Groups(group).NumDataPoints)
+                ReDim lowerY(lineData.Groups(group).NumDataPoints)
+                Dim upperCount As Integer = 0, lowerCount As Integer = 0
 
-                For L = 1 To lineData.Groups(m).NumDataPoints
-                    With lineData.Groups(m).XYData(L)
+                For L = 1 To lineData.Groups(group).NumDataPoints
+                    With lineData.Groups(group).XYData(L)
                         If .X <> -1.7E+308 Then
 
                             If .Upper <> -1.7E+308 Then
-                                k = k + 1
+                                upperCount = upperCount + 1
 
-                                s(k) = .X
-                                y(k) = .Upper
+                                upperX(upperCount) = .X
+                                upperY(upperCount) = .Upper
                                 End If
 
                             If .Lower <> -1.7E+308 Then
-                                r = r + 1
+                                lowerCount = lowerCount + 1
 
-                                n(r) = .X
-                                o(r) = .Lower
+                                lowerX(lowerCount) = .X
+                                lowerY(lowerCount) = .Lower
                             End If
 
                         End If
@@ -389,24 +389,24 @@ End Sub
 
                 Next
 
-                ' This parses as k Or (r > 0), and the Boolean becomes -1, so it is true when
+                ' This parses as upperCount Or (lowerCount > 0), and the Boolean becomes -1, so it is true when
                 ' either the upper or the lower series has points.
-                If k Or r > 0 Then
+                If upperCount Or lowerCount > 0 Then
                     ' Each series is trimmed to its own count. Upper and lower can differ in
                     ' length because a point is kept only when its own bound is present.
-                    ReDim Preserve s(k), y(k), n(r), o(r)
+                    ReDim Preserve upperX(upperCount), upperY(upperCount), lowerX(lowerCount), lowerY(lowerCount)
 
-                    Dim t As ChartStructures.LineStructure = LineRenderer.GetLineFormat(m, plotLine.PlotLine.Line)
+                    Dim lineFormat As ChartStructures.LineStructure = LineRenderer.GetLineFormat(group, plotLine.PlotLine.Line)
 
-                    LineRenderer.DrawCurveWithArrows(1, k, s, y, t, meta, gr)
+                    LineRenderer.DrawCurveWithArrows(1, upperCount, upperX, upperY, lineFormat, meta, gr)
                     ' With showBand False only the upper bound is drawn. Both bounds use the same
                     ' per-group line format.
-                    If showBand Then LineRenderer.DrawCurveWithArrows(1, r, n, o, t, meta, gr)
+                    If showBand Then LineRenderer.DrawCurveWithArrows(1, lowerCount, lowerX, lowerY, lineFormat, meta, gr)
                 End If
 
             Next
 
-            ReDim s(0), y(0), n(0), o(0)
+            ReDim upperX(0), upperY(0), lowerX(0), lowerY(0)
 
         Catch ex As Exception
 
@@ -415,41 +415,41 @@ End Sub
     End Sub
 
     Private Sub DrawFillGroups(ByRef lineData As QCPlotLineDataType, ByRef plotLine As ChartStructures.LinePlotLineType, ByRef meta As ChartStructures.MetaType, ByRef gr As System.Drawing.Graphics)
-        Dim m() As Double, n() As Double
+        Dim pointX() As Double, pointY() As Double
         Try
-            For j = 1 To lineData.NumGroups
+            For group = 1 To lineData.NumGroups
 
-                ReDim m(lineData.Groups(j).NumDataPoints)
-                ReDim n(lineData.Groups(j).NumDataPoints)
-                Dim r As Integer = 0
+                ReDim pointX(lineData.Groups(group).NumDataPoints)
+                ReDim pointY(lineData.Groups(group).NumDataPoints)
+                Dim pointCount As Integer = 0
 
-                For L = 1 To lineData.Groups(j).NumDataPoints
-                    With lineData.Groups(j).XYData(L)
+                For L = 1 To lineData.Groups(group).NumDataPoints
+                    With lineData.Groups(group).XYData(L)
                         ' This uses the same compaction as the line groups. The polygon is then
                         ' clipped to the axis along FillDirection.
                         If .X <> -1.7E+308 And .Y <> -1.7E+308 Then
 
-                            r = r + 1
-                            m(r) = .X
-                            n(r) = .Y
+                            pointCount = pointCount + 1
+                            pointX(pointCount) = .X
+                            pointY(pointCount) = .Y
                         End If
                     End With
 
                 Next
 
-                If r > 0 Then
-                    ReDim Preserve m(r)
-                    ReDim Preserve n(r)
+                If pointCount > 0 Then
+                    ReDim Preserve pointX(pointCount)
+                    ReDim Preserve pointY(pointCount)
 
-                    Dim s As ChartStructures.FillFormatStructure = LineRenderer.ResolveFormat(j, plotLine.PlotLineShade)
+                    Dim fillFormat As ChartStructures.FillFormatStructure = LineRenderer.ResolveFormat(group, plotLine.PlotLineShade)
 
-                    LineRenderer.ClipPolygonToAxis(plotLine.PlotLineShade.FillDirection, r, m, n, s, meta, gr)
+                    LineRenderer.ClipPolygonToAxis(plotLine.PlotLineShade.FillDirection, pointCount, pointX, pointY, fillFormat, meta, gr)
 
                 End If
 
             Next
 
-            ReDim m(0), n(0)
+            ReDim pointX(0), pointY(0)
 
         Catch ex As Exception
 
