@@ -7,14 +7,14 @@ Partial Module ChartStructures
         Dim Xfactor As Double
         Dim Yfactor As Double
 
-        Friend Sub Load(ByVal d As String)
+        Friend Sub Load(ByVal text As String)
 
             Dim i As Integer
             Dim c() As String = {StringTable2.GetText(2624)}
 
             ' Ten or fewer fields counts as no usable record; SetDefaults is applied and nothing
             ' below runs.
-            i = LineParser.ParseFields(d, ReportSettings.ChDel, c)
+            i = LineParser.ParseFields(text, ReportSettings.ChDel, c)
             If i > 10 Then GoTo 10
 
             Call SetDefaults()

@@ -166,7 +166,7 @@ Partial Module ChartStructures
         ''' positions starting at c(1). A full record needs 58 + NumGroupVars fields, e.g.
         ''' NumGroupVars = 2 puts ShowSliceBorder at c(60).
         ''' </summary>
-        Friend Sub Load(ByVal d As String)
+        Friend Sub Load(ByVal text As String)
 
             Dim c() As String = {StringTable2.GetText(2624)}
             Dim i As Integer
@@ -175,7 +175,7 @@ Partial Module ChartStructures
 
             ' Past the threshold, every position up to the last is assumed present; the reads
             ' index c without checking j against i.
-            i = LineParser.ParseFields(d, ReportSettings.ChDel2, c)
+            i = LineParser.ParseFields(text, ReportSettings.ChDel2, c)
             If i <= 10 Then
                 j = 0
                 Version = 0
