@@ -2,7 +2,7 @@ Namespace BRAVATRO
 Partial Public NotInheritable Class PanelFrm
 
     ''' <summary>
-    ''' RunProcedure stands in PanelFrm.5, which comes in with the procedures' classes; until then
+    ''' RunProcedure stands in PanelFrm.RunProcedure.vb, which comes in with the procedures' classes; until then
     ''' the call below compiles to nothing, as a procedure id with no case.
     ''' </summary>
     Partial Private Sub RunProcedure()

@@ -1,7 +1,7 @@
 Imports Charting
 
 ' The chart dialogs that the procedure panel's saved-plot buttons reopen (PanelFrm.OnPlotButtonClick,
-' PanelFrm.10.vb) and that no file holds. Each is a chart dialog as ScatterPlotFrm1 is: it holds the
+' PanelFrm.PlotButton.vb) and that no file holds. Each is a chart dialog as ScatterPlotFrm1 is: it holds the
 ' plot input to edit (Frm: the settings SPL and the input text InString) and is read back after
 ' ShowDialog when not Cancelled.
 Namespace BRAVATRO

@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 ' The procedures of the ids listed below are not in the project's files: PanelFrm.RunProcedure
-' (PanelFrm.5.vb) names a class for each of them, but no file holds that class or any other code
+' (PanelFrm.RunProcedure.vb) names a class for each of them, but no file holds that class or any other code
 ' of the procedure. Each name here is a plain stand-in. Like an id with no case, which the comment
 ' in RunProcedure says starts nothing, its Run starts nothing; the outcome check after the Select
 ' then runs as for such an id.
