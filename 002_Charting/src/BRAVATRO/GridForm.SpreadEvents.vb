@@ -112,7 +112,6 @@ Namespace BRAVATRO
             ' Detaches the handler that HandleEditStartPrimary attached.
             RemoveHandler FpSpread1.EditingControl.MouseDown, AddressOf FpSpread1_EditorMouseDown
 
-            'fix for issue 17232
             'If I am not checking the count of the stack and assigning the
             'enabled property directly, it was extra status marks in the
             'Edit->Undo as well as Toolbar undo button when data is changed and then
@@ -126,7 +125,6 @@ Namespace BRAVATRO
                 mnu_EditUndo_Data.Enabled = False
             End If
 
-            'also fix for issue 17232
             Menu_Edit_Undo.Enabled = mnu_EditUndo_Data.Enabled
 
             If FpSpread1.UndoManager.RedoList IsNot Nothing Then
@@ -134,7 +132,6 @@ Namespace BRAVATRO
             Else
                 mnu_EditRedo_Data.Enabled = False
             End If
-            'fix for 17232
             Toolbar_Undo.Enabled = mnu_EditRedo_Data.Enabled
 
             ' Puts back the Undo text that edit start replaced with the formula context-menu text.
@@ -325,14 +322,12 @@ Namespace BRAVATRO
         Private Sub HandleEditEndSecondary(ByVal sender As Object, ByVal e As EventArgs) Handles FpSpread2.EditModeOff
             RemoveHandler FpSpread2.EditingControl.MouseDown, AddressOf FpSpread2_EditorMouseDown
 
-            'fix for issue 17232
             If FpSpread1.UndoManager.UndoList IsNot Nothing Then
                 mnu_EditUndo_Data.Enabled = FpSpread1.UndoManager.UndoList.Count > 0
             Else
                 mnu_EditUndo_Data.Enabled = False
             End If
 
-            'also fix for 17232
             Menu_Edit_Undo.Enabled = mnu_EditUndo_Data.Enabled
 
             If FpSpread1.UndoManager.RedoList IsNot Nothing Then
@@ -340,7 +335,6 @@ Namespace BRAVATRO
             Else
                 mnu_EditRedo_Data.Enabled = False
             End If
-            'fix for 17232
             Toolbar_Undo.Enabled = mnu_EditRedo_Data.Enabled
 
             Menu_Edit_Undo.Text = _originalUndoText
