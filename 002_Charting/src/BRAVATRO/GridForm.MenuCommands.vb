@@ -120,23 +120,23 @@ Namespace BRAVATRO
                     ' does not dispose a form when it closes, so each dialog created here is
                     ' disposed explicitly.
                     Dim FrmName As New NameLabelFrm(0, True)
-                    Dim AskCue1 = FrmName.ShowDialog()
+                    FrmName.ShowDialog()
                     FrmName.Dispose()
                 Case Menu_Data_VariableInfo_Label.Name
                     Dim FrmLabel As New NameLabelFrm(0, False)
-                    Dim AskCue1 = FrmLabel.ShowDialog()
+                    FrmLabel.ShowDialog()
                     FrmLabel.Dispose()
                 Case Menu_Data_VariableInfo_DataType.Name
                     ' Data type and format open the same form.
-                    Dim AskCue1 = Charting.AppContext.ChartFormFactory.GetDataFormatForm().ShowDialog()
+                    Charting.AppContext.ChartFormFactory.GetDataFormatForm().ShowDialog()
                 Case Menu_Data_VariableInfo_Format.Name
-                    Dim AskCue1 = Charting.AppContext.ChartFormFactory.GetDataFormatForm().ShowDialog()
+                    Charting.AppContext.ChartFormFactory.GetDataFormatForm().ShowDialog()
                 Case Menu_Data_VariableInfo_ValueLabel.Name
                     Dim FrmVLDefine As New ValueLabelFrm
-                    Dim AskCue1 = FrmVLDefine.ShowDialog()
+                    FrmVLDefine.ShowDialog()
                     FrmVLDefine.Dispose()
                 Case Context_Data_LabelsList.Name
-                    Dim AskCue1 = Charting.AppContext.ChartFormFactory.GetLabelsListForm().ShowDialog()
+                    Charting.AppContext.ChartFormFactory.GetLabelsListForm().ShowDialog()
                 Case Menu_Data_VariableInfo_Transformation.Name
                     ' This edits the transformation for the active index. The Transformations menu
                     ' entries below pass 0 and vary only the mode (0, 1 or 2).
@@ -147,7 +147,7 @@ Namespace BRAVATRO
                     ' The entry of the variable sheet's value-order row (5), whose label is this
                     ' dialog's title: the value order of the active variable.
                     Dim FrmValueOrder As New ValueOrderFrm
-                    Dim AskCue1 = FrmValueOrder.ShowDialog()
+                    FrmValueOrder.ShowDialog()
                     FrmValueOrder.Dispose()
                 Case Menu_Data_VariableInfo_Filter.Name
                     FilterSubs(5)
@@ -170,7 +170,7 @@ Namespace BRAVATRO
                     ' This is built with this grid passed in, unlike the plain value-label dialog
                     ' above.
                     Dim FrmVLPreset As New ValueLabelFrm(Me)
-                    Dim AskCue1 = FrmVLPreset.ShowDialog()
+                    FrmVLPreset.ShowDialog()
                     FrmVLPreset.Dispose()
 
                 Case Menu_Data_Sort.Name : ApplySelectionDialog()

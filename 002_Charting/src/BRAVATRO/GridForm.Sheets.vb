@@ -226,8 +226,7 @@ Partial Public NotInheritable Class GridForm
 
 
             ' reset spreadsheet error
-            Dim dblVB6CallRetVal As Boolean
-            dblVB6CallRetVal = Context.ResetError()
+            Context.ResetError()
 			SetExtraRowVisible(False)
             SetRecalcLocked((True), (False))
 			

@@ -97,9 +97,9 @@ Partial Public NotInheritable Class GridForm
             Select Case keyData
                 Case Keys.Enter, Keys.Tab, Keys.Enter Or Keys.Shift, Keys.Tab Or Keys.Shift
                     If ActivePane = ImportSettings.EditTarget.Grid Then
-                        Dim Result1 As Boolean = Me.FpSpread1.Focus()
+                        Me.FpSpread1.Focus()
                     Else
-                        Dim Result1 As Boolean = Me.FpSpread2.Focus()
+                        Me.FpSpread2.Focus()
                     End If
                     If ActivePane = ImportSettings.EditTarget.Grid Then
                         Me.HandleNavigationKey(keyData, Me.DataSheet)
@@ -304,7 +304,7 @@ Partial Public NotInheritable Class GridForm
             ' The exit dialog is shown only while refreshing and when no other dialog is open.
             If IsRefreshing And ReportSettings.DialogCnt = 0 Then
                 Dim GoBack As Integer, ExitWindowFrmObj As New ExitWindowFrm
-                Dim Result1 As DialogResult = ExitWindowFrmObj.ShowDialog()
+                ExitWindowFrmObj.ShowDialog()
                 GoBack = ExitWindowFrmObj.ExitMessageButtonResult
                 ExitWindowFrmObj.Dispose()
                 Application.DoEvents()

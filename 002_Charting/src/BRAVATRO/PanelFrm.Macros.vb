@@ -15,7 +15,6 @@ Partial Public Class PanelFrm
         Dim defColor As System.Drawing.Color 'contains the default title color
         Dim defBackColor As System.Drawing.Color 'Default back color for the field boxes
         Dim option_num As Integer
-        Dim bForus As Boolean
 
         ' Matching ignores case; a sender that matches no case still reaches sendMessage with
         ' option_num 0.
@@ -126,7 +125,7 @@ sendMessage:
                 .BackColor = StateHolder.selectedBackColor
             End With
             Menu_Help_GuideMe_Forward.Enabled = False
-            bForus = Label_GuideMe.Focus
+            Label_GuideMe.Focus()
             If StateHolder.checkBoxON = 1 Then
                 Call RuleRunner.ColorSelected(StateHolder.topics(StateHolder.onSubTopic).CheckOption, StateHolder.checkForColor, defColor, StateHolder.checkForBackColor, defColor, Records, Me)
             End If
