@@ -7,7 +7,7 @@ Partial Public NotInheritable Class Props2corr2014
     ''' Reads and checks the power inputs into ColumnOptions. On invalid input it sets
     ''' _crossTab.FormError, sets ErrorFlag to 1 and returns early.
     ''' </summary>
-    Private Sub IntPwr()
+    Private Sub ReadPowerInputs()
         ColumnOptions.Proportion1 = Totals.InputValues.Value1
         ColumnOptions.Proportion2 = Totals.InputValues.Value2
         ColumnOptions.Proportion3 = Totals.InputValues.Value3

@@ -54,7 +54,7 @@ Private Sub ComputeTotals()
 
 		Totals.TerminateFlag = CellGrid(220).Values(0)
 		' Cleared here so the checks below react only to a flag raised by ComputeCrossTab or
-		' IntPwr.
+		' ReadPowerInputs.
 		_crossTab.ErrorFlag = 0
 
 		ComputeCrossTab()
@@ -63,7 +63,7 @@ Private Sub ComputeTotals()
 		If (_crossTab.ErrorFlag <> 0) Then
 			Exit Sub
 		End If
-		IntPwr()
+		ReadPowerInputs()
 		If (_crossTab.ErrorFlag <> 0) Then
 			Exit Sub
 		End If
