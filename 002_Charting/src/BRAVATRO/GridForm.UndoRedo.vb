@@ -16,17 +16,17 @@ Partial Public NotInheritable Class GridForm
         Dim MruFile As DataFile
         Dim strLine As String = ""
         strScratchPath = "" : MruFile = New DataFile
-        Dim VBLoopVar2 As Integer
-        Dim VBLoopVar3 As Integer
+        Dim RecentIndex As Integer
+        Dim ExampleIndex As Integer
         Dim strReturn() As String, strValue() As String
         Dim SpaceLoc As Integer, IntVal As Integer
         Try
 
-            For VBLoopVar2 = 1 To 8
-                _recentFileItems(VBLoopVar2).Visible = False
+            For RecentIndex = 1 To 8
+                _recentFileItems(RecentIndex).Visible = False
             Next
-            For VBLoopVar3 = 1 To 20
-                _exampleMenuItems(VBLoopVar3).Visible = False
+            For ExampleIndex = 1 To 20
+                _exampleMenuItems(ExampleIndex).Visible = False
             Next
             strScratchPath = ReportSettings.LastDirectory & StringTable2.GetText(271913)
 
@@ -84,12 +84,12 @@ Partial Public NotInheritable Class GridForm
     End Sub
 
     Public Sub ResetFileInfo()
-        Dim VBLoopVar As Integer
+        Dim NameIndex As Integer
 
         ' Eleven name slots, 0 to 10, get the same text.
         ReDim DefaultFile.Name(10)
-        For VBLoopVar = 0 To 10
-            DefaultFile.Name(VBLoopVar) = StringTable2.GetText(272235)
+        For NameIndex = 0 To 10
+            DefaultFile.Name(NameIndex) = StringTable2.GetText(272235)
         Next
         ' Each target gets its own Clone result rather than a reference to DefaultFile.
         ReportSettings.ReportLayout = CType(DefaultFile.Clone(), ImportSettings.FileInfoType)

@@ -120,7 +120,7 @@ Namespace BRAVATRO
             _activeCellSynced = True
         End Sub
         Private Sub ZoomInClicked(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles ZoomInButton.MouseDown
-            Dim MyTest As Integer
+            Dim ZoomPercent As Integer
             IsZoomRepeating = True
             ZoomInButton().BackgroundImage = DpiScaler.ResizeImage(ImageResources.Zoom_Plus_Red, 1, True)
 
@@ -140,20 +140,20 @@ Namespace BRAVATRO
 
             'THIS SECTION ALWAYS MAKES THE ACTUAL ZOOM NUMBER THE WHOLE NUMBER
             If TrackBarZoomSlider().Value <= 1000 Then
-                MyTest = CInt(TrackBarZoomSlider().Value / 10)
+                ZoomPercent = CInt(TrackBarZoomSlider().Value / 10)
             Else
-                MyTest = CInt(100 + (TrackBarZoomSlider().Value - 1000) / 3)
+                ZoomPercent = CInt(100 + (TrackBarZoomSlider().Value - 1000) / 3)
             End If
             ' Rounding down after a zoom in means a press never lands above the stepped value. For
             ' example, 1015 gives 105%, which snaps back to 100% and 1000.
-            MyTest = CInt(10 * Math.Floor(MyTest / 10))
-            If MyTest <= 100 Then
-                TrackBarZoomSlider().Value = MyTest * 10
+            ZoomPercent = CInt(10 * Math.Floor(ZoomPercent / 10))
+            If ZoomPercent <= 100 Then
+                TrackBarZoomSlider().Value = ZoomPercent * 10
             Else
-                TrackBarZoomSlider().Value = 1000 + (MyTest - 100) * 3
+                TrackBarZoomSlider().Value = 1000 + (ZoomPercent - 100) * 3
             End If
-            ZoomComboBox().Text = CStr(MyTest) & GetText(29083)
-            ApplyZoom(MyTest)
+            ZoomComboBox().Text = CStr(ZoomPercent) & GetText(29083)
+            ApplyZoom(ZoomPercent)
 
             Application.DoEvents()
             LastTickDelta = 0
@@ -198,15 +198,15 @@ Namespace BRAVATRO
                 Else
                     TrackBarZoomSlider().Value = 1900
                 End If
-                Dim MyTest As Integer
+                Dim ZoomPercent As Integer
                 If TrackBarZoomSlider().Value <= 1000 Then
-                    MyTest = CInt(TrackBarZoomSlider().Value / 10)
+                    ZoomPercent = CInt(TrackBarZoomSlider().Value / 10)
                 Else
-                    MyTest = CInt(100 + (TrackBarZoomSlider().Value - 1000) / 3)
+                    ZoomPercent = CInt(100 + (TrackBarZoomSlider().Value - 1000) / 3)
                 End If
 
-                ZoomComboBox().Text = CStr(MyTest) & GetText(29083)
-                ApplyZoom(MyTest)
+                ZoomComboBox().Text = CStr(ZoomPercent) & GetText(29083)
+                ApplyZoom(ZoomPercent)
 
                 Application.DoEvents()
                 ElseLimitMet = False
@@ -224,7 +224,7 @@ Namespace BRAVATRO
             Loop
         End Sub
         Private Sub ZoomOutClicked(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles ZoomOutButton.MouseDown
-            Dim MyTest As Integer
+            Dim ZoomPercent As Integer
             IsZoomRepeating = True
             ZoomOutButton().BackgroundImage = DpiScaler.ResizeImage(ImageResources.Zoom_Minus_Red, 1, True)
 
@@ -244,20 +244,20 @@ Namespace BRAVATRO
 
             'THIS SECTION ALWAYS MAKES THE ACTUAL ZOOM NUMBER THE WHOLE NUMBER
             If TrackBarZoomSlider().Value <= 1000 Then
-                MyTest = CInt(TrackBarZoomSlider().Value / 10)
+                ZoomPercent = CInt(TrackBarZoomSlider().Value / 10)
             Else
-                MyTest = CInt(100 + (TrackBarZoomSlider().Value - 1000) / 3)
+                ZoomPercent = CInt(100 + (TrackBarZoomSlider().Value - 1000) / 3)
             End If
             ' Rounding up after a zoom out means a press never lands below the stepped value. For
             ' example, 950 gives 95%, which snaps to 100% and 1000.
-            MyTest = CInt(10 * Math.Ceiling(MyTest / 10))
-            If MyTest <= 100 Then
-                TrackBarZoomSlider().Value = MyTest * 10
+            ZoomPercent = CInt(10 * Math.Ceiling(ZoomPercent / 10))
+            If ZoomPercent <= 100 Then
+                TrackBarZoomSlider().Value = ZoomPercent * 10
             Else
-                TrackBarZoomSlider().Value = 1000 + (MyTest - 100) * 3
+                TrackBarZoomSlider().Value = 1000 + (ZoomPercent - 100) * 3
             End If
-            ZoomComboBox().Text = CStr(MyTest) & GetText(29083)
-            ApplyZoom(MyTest)
+            ZoomComboBox().Text = CStr(ZoomPercent) & GetText(29083)
+            ApplyZoom(ZoomPercent)
 
             Application.DoEvents()
             LastTickDelta = 0
@@ -290,15 +290,15 @@ Namespace BRAVATRO
                 Else
                     TrackBarZoomSlider().Value = 400
                 End If
-                Dim MyTest As Integer
+                Dim ZoomPercent As Integer
                 If TrackBarZoomSlider().Value <= 1000 Then
-                    MyTest = CInt(TrackBarZoomSlider().Value / 10)
+                    ZoomPercent = CInt(TrackBarZoomSlider().Value / 10)
                 Else
-                    MyTest = CInt(100 + (TrackBarZoomSlider().Value - 1000) / 3)
+                    ZoomPercent = CInt(100 + (TrackBarZoomSlider().Value - 1000) / 3)
                 End If
 
-                ZoomComboBox().Text = CStr(MyTest) & GetText(29083)
-                ApplyZoom(MyTest)
+                ZoomComboBox().Text = CStr(ZoomPercent) & GetText(29083)
+                ApplyZoom(ZoomPercent)
 
                 Application.DoEvents()
                 ElseLimitMet = False
@@ -316,19 +316,19 @@ Namespace BRAVATRO
             Loop
         End Sub
         Private Sub UpdateZoomText(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles TrackBarZoomSlider.ValueChanged
-            Dim MyTest As Integer
+            Dim ZoomPercent As Integer
 
             ' The slider runs on two scales that meet at 1000. Values 400 to 1000 give 40% to 100%
             ' at 10 units a percent, and 1000 to 1900 give 100% to 400% at 3 units a percent. For
             ' example, 700 gives 70% and 1150 gives 150%. Every conversion in this class must keep
             ' to these two scales.
             If TrackBarZoomSlider().Value <= 1000 Then
-                MyTest = CInt(TrackBarZoomSlider().Value / 10)
+                ZoomPercent = CInt(TrackBarZoomSlider().Value / 10)
             Else
-                MyTest = CInt(100 + (TrackBarZoomSlider().Value - 1000) / 3)
+                ZoomPercent = CInt(100 + (TrackBarZoomSlider().Value - 1000) / 3)
             End If
-            ZoomComboBox().Text = CStr(MyTest) & GetText(29083)
-            ApplyZoom(MyTest)
+            ZoomComboBox().Text = CStr(ZoomPercent) & GetText(29083)
+            ApplyZoom(ZoomPercent)
 
         End Sub
         Private Sub ApplyZoomFromText()
@@ -409,22 +409,22 @@ Namespace BRAVATRO
             ClampSplitter()
         End Sub
         Private Sub SyncZoomFromSheet()
-            Dim MyTest As Integer
+            Dim ZoomPercent As Integer
 
             ' This reads the zoom back from the sheet and only updates the slider and text;
             ' ApplyZoom is not called here. A ZoomFactor of 1.5 gives 1150, and the clamps keep
             ' the slider within 400 to 1900.
-            MyTest = CInt(FpSpread2.ZoomFactor * 100)
-            If MyTest > 400 Then MyTest = 400
-            If MyTest < 40 Then MyTest = 40
+            ZoomPercent = CInt(FpSpread2.ZoomFactor * 100)
+            If ZoomPercent > 400 Then ZoomPercent = 400
+            If ZoomPercent < 40 Then ZoomPercent = 40
 
-            If MyTest <= 100 Then
-                TrackBarZoomSlider().Value = MyTest * 10
+            If ZoomPercent <= 100 Then
+                TrackBarZoomSlider().Value = ZoomPercent * 10
             Else
-                TrackBarZoomSlider().Value = 1000 + (MyTest - 100) * 3
+                TrackBarZoomSlider().Value = 1000 + (ZoomPercent - 100) * 3
             End If
 
-            ZoomComboBox().Text = CStr(MyTest) & GetText(29083)
+            ZoomComboBox().Text = CStr(ZoomPercent) & GetText(29083)
         End Sub
         Private Sub LoadGridData()
             Dim ColHeaders() As String
