@@ -81,7 +81,7 @@ Partial Public NotInheritable Class ARIMA11
         'get set here to start
         ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, ErrorsA, CoefficientsB, ErrorsB, ModelType, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, ConvergedFlag, IterationCount2, ArrayStart, ConvergenceCode)
         If ConvergenceCode = -100 Then 'messed it up somehow
-            Call setup_cert()
+            Call HandleFitFailure()
             Exit Sub
         End If
         Call FillValueMatrix()
@@ -107,7 +107,7 @@ zap:
         If Len(ErrorMessage) > 0 Then Exit Sub
         ArimaModule.ForwardBackwardPass(ForecastSeries, CoefficientVector, MeanVector, ArCoefficients2, ErrorsA, CoefficientsB, ErrorsB, ModelType, DiffCount, FlagIndex, DifferenceMode, NumberOfParameters, ArOrder2, ConvergedFlag, IterationCount2, ArrayStart, ConvergenceCode)
         If ConvergenceCode = -100 Then 'messed it up somehow
-            Call setup_cert()
+            Call HandleFitFailure()
             Exit Sub
         End If
         Call FillValueMatrix()

@@ -8,10 +8,5 @@ Partial Public NotInheritable Class ARIMA11
 	Private Sub HandleFitFailure()
 		ErrorMessage = Charting.StringTable2.GetText(807746)
 	End Sub
-
-	''' <summary>Same as HandleFitFailure (the estimation loop's name for it).</summary>
-	Private Sub setup_cert()
-		HandleFitFailure()
-	End Sub
 End Class
 End Namespace
