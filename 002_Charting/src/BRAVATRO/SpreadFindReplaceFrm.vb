@@ -268,11 +268,11 @@ Partial Public NotInheritable Class SpreadFindReplaceFrm
             StrCellVal = Replace(StrCellVal, GridForm.Preferences.FindWhat, GridForm.Preferences.ReplaceWith, 1, -1, CompareMethod.Text)
             Dim act As New CellValueUndoAction(R, C, StrCellVal)
             GridForm.FpSpread1.UndoManager.PerformUndoAction(act)
-            ' The next search starts from SARow and SACol as set in GetSCinfo, not from R and C.
+            ' The next search starts from SARow and SACol as set in GetSelectionInfo, not from R and C.
             ' The BMatch passed in is overwritten by CheckCell.
-            accs22ItemFound(BMatch, SARow, SACol, True)
+            FindNextMatch(BMatch, SARow, SACol, True)
         Else
-            accs22ItemFound(BMatch, SARow, SACol, False)
+            FindNextMatch(BMatch, SARow, SACol, False)
         End If
 
     End Sub
@@ -308,7 +308,7 @@ Partial Public NotInheritable Class SpreadFindReplaceFrm
         MessageBox.Show(StrMsg, "Replace All", MessageBoxButtons.OK, MessageBoxIcon.Information)
     End Sub
 
-    Private Sub accs22ItemFound(ByRef BMatch As Boolean, ByVal R As Integer, ByVal C As Integer, _
+    Private Sub FindNextMatch(ByRef BMatch As Boolean, ByVal R As Integer, ByVal C As Integer, _
     ByVal NeedToChangeCell As Boolean)
         Dim CellEndReached As Boolean
         Dim StartCol As Integer = C
@@ -352,7 +352,7 @@ Partial Public NotInheritable Class SpreadFindReplaceFrm
                             GridForm.UpdateStatusLabels()
                             PosFormToSpread()
                             GridForm.DataSheet.ClearSelection()
-                            ' Puts back the range captured in GetSCinfo so the next search covers
+                            ' Puts back the range captured in GetSelectionInfo so the next search covers
                             ' the same cells.
                             If SelRange IsNot Nothing Then
                                 GridForm.DataSheet.AddSelection(SelRange.Row, SelRange.Column, SelRange.RowCount, SelRange.ColumnCount)
@@ -433,7 +433,7 @@ Partial Public NotInheritable Class SpreadFindReplaceFrm
         Next
     End Sub
 
-    Private Sub GetSCinfo()
+    Private Sub GetSelectionInfo()
         'Get selection info
         With GridForm.DataSheet 'selected cell or range
             Dim Rows As Integer = .NonEmptyRowCount
@@ -540,15 +540,15 @@ Partial Public NotInheritable Class SpreadFindReplaceFrm
         Dim BMatch As Boolean
         Select Case FindType
             Case 0 'find next
-                GetSCinfo()
-                accs22ItemFound(BMatch, SARow, SACol, False)
+                GetSelectionInfo()
+                FindNextMatch(BMatch, SARow, SACol, False)
             Case 1 'replace
-                GetSCinfo()
+                GetSelectionInfo()
                 ' Replace checks the active cell itself. When it does not match, the call only
                 ' moves to the next match and reports under the Find Next title.
                 FindIt(False, GridForm.DataSheet.ActiveRowIndex + 1, GridForm.DataSheet.ActiveColumnIndex + 1)
             Case 2 'replace all
-                GetSCinfo()
+                GetSelectionInfo()
                 ReplaceAll(False)
         End Select
     End Sub
