@@ -255,7 +255,7 @@ Partial Public NotInheritable Class GridForm
 
                         LoadFileInfo(False)
                     Else
-                        Dim msgResult As DialogResult = MessageBox.Show(StringTable2.GetText(265375))
+                        MessageBox.Show(StringTable2.GetText(265375))
                     End If
                 End If
             Case 11
@@ -322,7 +322,7 @@ Partial Public NotInheritable Class GridForm
 
                             LoadFileInfo(False)
                         Else
-                            Dim msgResult As DialogResult = MessageBox.Show(StringTable2.GetText(265375))
+                            MessageBox.Show(StringTable2.GetText(265375))
                         End If
                     End If
 

@@ -304,7 +304,6 @@ Partial Public NotInheritable Class SpreadFindReplaceFrm
             StrMsg &= vbCrLf & "box."
             StrMsg &= vbCrLf & "Use the GRP(,,) operation to replace multiple items at once."
         End If
-        Dim Res As DialogResult = _
         MessageBox.Show(StrMsg, "Replace All", MessageBoxButtons.OK, MessageBoxIcon.Information)
     End Sub
 
@@ -377,11 +376,9 @@ Partial Public NotInheritable Class SpreadFindReplaceFrm
         Loop
 
         If Not BMatch And Not NeedToChangeCell Then
-            Dim Res As DialogResult = _
             MessageBox.Show("Find next, couldn't find """ _
             & FormatHelpers.StringReplaceComma(GridForm.Preferences.FindWhat, False) & """.", "Find Next", MessageBoxButtons.OK, MessageBoxIcon.Information)
         ElseIf Not BMatch And NeedToChangeCell Then
-            Dim Res As DialogResult = _
             MessageBox.Show("Replace, couldn't find """ _
             & FormatHelpers.StringReplaceComma(GridForm.Preferences.FindWhat, False) & """.", "Replace", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If

@@ -269,7 +269,7 @@ Public NotInheritable Class TransformIfThenFrm
         While result_var = DialogResult.OK
             TB_ResultVar.Text = ReportSettings.VarNames(ResultVariableIndex)
             If UCase(Trim(TB_ResultVar.Text)) = UCase(Selected_Variable_Transformed) Then
-                Dim Msg = MsgBox("Recode variable is the same as the result variable, " & vbCrLf & _
+                MsgBox("Recode variable is the same as the result variable, " & vbCrLf & _
                             "   double click the result variable text box to give a different name.", _
                                  MsgBoxStyle.OkOnly, "Warning Message")
                 result_var = VarSelFrm.PromptForVariable(ResultVariableIndex, _

@@ -64,7 +64,7 @@ Partial Public NotInheritable Class ValueLabelFrm
                 ReadSheetIntoLabelList(GrdF.WorkbookState.LabelLists(GrdF.WorkbookState.LabelCount))
                 Dim Item As Integer = ListNamesBox.Items.Add(GrdF.WorkbookState.LabelLists(GrdF.WorkbookState.LabelCount).Name)
             Else
-                Dim d = MessageBox.Show(StringTable2.GetText(319379), StringTable2.GetText(319537), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show(StringTable2.GetText(319379), StringTable2.GetText(319537), MessageBoxButtons.OK, MessageBoxIcon.Error)
                 CancelButton.PerformClick()
             End If
         End If
@@ -240,7 +240,7 @@ Partial Public NotInheritable Class ValueLabelFrm
                 GrdF.WorkbookState.IsTruncated = True
                 OkButton.PerformClick()
             Else
-                Dim d = MessageBox.Show(StringTable2.GetText(319379), StringTable2.GetText(319537), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show(StringTable2.GetText(319379), StringTable2.GetText(319537), MessageBoxButtons.OK, MessageBoxIcon.Error)
                 CancelButton.PerformClick()
             End If
         End If

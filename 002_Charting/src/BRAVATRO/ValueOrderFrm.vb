@@ -271,11 +271,11 @@ Public NotInheritable Class ValueOrderFrm
                         Next Cnt
                         TotalW = TotalW + Wasted
                         If Wasted = 0 And SortBlanks = False Then 'No Transactions Done
-                            Dim MsgResult As MsgBoxResult = MsgBox(" - all values currently have a value order designated", MsgBoxStyle.OkOnly, StringTable2.GetText(323459))
+                            MsgBox(" - all values currently have a value order designated", MsgBoxStyle.OkOnly, StringTable2.GetText(323459))
                         End If
                     End If
                 ElseIf SortBlanks = False Then
-                    Dim MsgResult As MsgBoxResult = MsgBox(AppHelpers.TruncateName(ReportSettings.VarNames(VarC), 20) & " - no values found to be inserted", MsgBoxStyle.OkOnly, StringTable2.GetText(323459))
+                    MsgBox(AppHelpers.TruncateName(ReportSettings.VarNames(VarC), 20) & " - no values found to be inserted", MsgBoxStyle.OkOnly, StringTable2.GetText(323459))
                 End If
             End If
 

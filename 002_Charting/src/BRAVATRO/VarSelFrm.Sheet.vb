@@ -197,10 +197,10 @@ Partial Public NotInheritable Class VarSelFrm
                         VarLabels(J) = LineParser.CleanText(varinfo(J).Label)
                     Next
                 Else
-                    Dim answer As DialogResult = MessageBox.Show(StringTable2.GetText(328240) + FName + StringTable2.GetText(328261))
+                    MessageBox.Show(StringTable2.GetText(328240) + FName + StringTable2.GetText(328261))
                 End If
             Else
-                Dim answer As DialogResult = MessageBox.Show(StringTable2.GetText(328304) + FName + StringTable2.GetText(328325))
+                MessageBox.Show(StringTable2.GetText(328304) + FName + StringTable2.GetText(328325))
             End If
         Catch exception As Exception
             ' Any failure while reading, a missing file or a wrong extension all return 0
