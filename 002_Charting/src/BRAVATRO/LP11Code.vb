@@ -63,7 +63,7 @@ Public NotInheritable Class LP11Code
     ''' Writes one row per decision variable, 1 to StatN, then the objective total and a line ending
     ''' in ClientName.
     ''' </summary>
-    Private Sub LP11_1()
+    Private Sub WriteDecisionVariables()
         Dim I As Integer
         Dim J As Integer
         Dim CurVal As Integer
@@ -160,7 +160,7 @@ Public NotInheritable Class LP11Code
     ''' <summary>
     ''' Writes one row per constraint item: its Min, the value it reaches, and its Max.
     ''' </summary>
-    Private Sub LP11_2()
+    Private Sub WriteConstraintRows()
         Dim I As Integer
         Dim K As Integer
         Dim Sum As Double
@@ -216,9 +216,9 @@ Public NotInheritable Class LP11Code
 
     ''' <summary>
     ''' Prints the coefficient matrix, with one row per item whose Response is 1, 2 or 3. This is a
-    ''' narrower set than the Response &gt; 0 rows in LP11_2.
+    ''' narrower set than the Response &gt; 0 rows in WriteConstraintRows.
     ''' </summary>
-    Private Sub LP11_3()
+    Private Sub WriteCoefficientMatrix()
         Dim Loc As Integer
         Dim I As Integer
         Dim J As Integer
@@ -299,9 +299,9 @@ Public NotInheritable Class LP11Code
     Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         FieldTable = Records
         Panel = Frm
-        LP11_1()
-        LP11_2()
-        LP11_3()
+        WriteDecisionVariables()
+        WriteConstraintRows()
+        WriteCoefficientMatrix()
     End Sub
 End Class
 End Namespace

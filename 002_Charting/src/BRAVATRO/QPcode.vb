@@ -233,7 +233,7 @@ Public NotInheritable Class QPcode
     ''' Prints the MatDim by MatDim GMatrix with labels from VarLb. VarLb must hold at least MatDim
     ''' entries from index 1.
     ''' </summary>
-    Private Sub cMatTrx1()
+    Private Sub PrintGMatrix()
 
         'Matrix, plain or with doubled diagonal
 
@@ -310,13 +310,13 @@ Public NotInheritable Class QPcode
         Array.Clear(CB, 0, CB.Length)
 
 
-    End Sub 'end of cMatTrx1
+    End Sub 'end of PrintGMatrix
     ''' <summary>
-    ''' Prints GMatrix as an upper triangle. Its diagonal is always half the one printed by cMatTrx1
+    ''' Prints GMatrix as an upper triangle. Its diagonal is always half the one printed by PrintGMatrix
     ''' for the same MatrixMode. For example, a GMatrix diagonal of 0.8 in mode 0 prints 0.8 there
     ''' and 0.4 here; in mode 1 it prints 1.6 there and 0.8 here.
     ''' </summary>
-    Private Sub cMatTrx3()
+    Private Sub PrintGMatrixUpperHalf()
 
         '  Upper Half
 
@@ -401,12 +401,12 @@ Public NotInheritable Class QPcode
         Array.Clear(Double_CB, 0, Double_CB.Length)
 
 
-    End Sub 'end of cMatTrx3
+    End Sub 'end of PrintGMatrixUpperHalf
     ''' <summary>
     ''' Prints one row per sample with gStdUS 1, 2 or 3. It shows the sample's NC values of X and
     ''' gResid in a final extra column.
     ''' </summary>
-    Private Sub cMatTrx5()
+    Private Sub PrintResiduals()
 
         '  Residuals
 
@@ -515,13 +515,13 @@ Public NotInheritable Class QPcode
     Friend Sub Run(ByVal ProcIdNum As Integer, ByRef Records() As Charting.PlotData.VariableInfo, ByVal Frm As BRAVATRO.PanelFrm)
         FieldTable = Records
         MainPanel = Frm
-        ' DSum is the objective total MeanStdDev2 prints; MeanStd_Var clears it after, as LP11_2
+        ' DSum is the objective total MeanStdDev2 prints; MeanStd_Var clears it after, as WriteConstraintRows
         ' clears Temp and PrintConstraints SumTotal after the variable table that printed them.
         MeanStdDev2(DSum)
         MeanStd_Var()
-        cMatTrx1()
-        cMatTrx3()
-        cMatTrx5()
+        PrintGMatrix()
+        PrintGMatrixUpperHalf()
+        PrintResiduals()
     End Sub
 End Class
 End Namespace
