@@ -721,10 +721,9 @@ Public NotInheritable Class TransformIfThenFrm
                      ImportSettings.VariableField.Header2, _
                      VariableIndex, _
                      NewVarInfo)
-            Dim temp_flag = Charting.AppContext.ChartFormFactory.GetMainForm().FpSpread1 _
+            Charting.AppContext.ChartFormFactory.GetMainForm().FpSpread1 _
                                        .UndoManager.PerformUndoAction _
-                                       (CType(Undo_Trans_Action, _
-                                              FarPoint.Win.Spread.UndoRedo.UndoAction))
+                                       (Undo_Trans_Action)
         End If
     End Sub
 

@@ -58,9 +58,9 @@ Partial Public NotInheritable Class VarSelFrm
             cmdSelRemoveAll.Enabled = EnableRight
             cmdSelDelete.Enabled = True
             If (ReturnLeft) Then
-                Dim DummyBoolean As Boolean = cmdSelDown.Focus()
+                cmdSelDown.Focus()
             ElseIf (ReturnRight) Then
-                Dim DummyBoolean As Boolean = cmdSelTop.Focus()
+                cmdSelTop.Focus()
             End If
         End If
 
