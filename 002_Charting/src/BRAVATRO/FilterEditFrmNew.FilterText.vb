@@ -153,7 +153,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
 
         lstTemp = ListBox_Variables
         Call AppHelpers.CreateUniqueNumericArray(lstTemp, CInt(SpinBox_NumVarCols.Value))
-        Call sLoadListBox(CType(lstTemp, ListBoxNC))
+        Call ArrangeListColumns(CType(lstTemp, ListBoxNC))
         ListBox_Variables.Items.Clear()
         ' The list is cleared and then reloaded below from whichever array matches the current
         ' sort order.
@@ -165,12 +165,12 @@ Partial Public NotInheritable Class FilterEditFrmNew
             lstTemp = ListBox_Variables
             iCounter = 1
             Call AppHelpers.LoadSortedValues(lstTemp, _listValues, iCounter, ReportSettings.SortColumnIndex)
-            Call sLoadListBox(CType(lstTemp, ListBoxNC))
+            Call ArrangeListColumns(CType(lstTemp, ListBoxNC))
         Else
             lstTemp = ListBox_Variables
             iCounter = 1
             Call AppHelpers.LoadSortedValues(lstTemp, _defaultValues, iCounter, ReportSettings.SortColumnIndex)
-            Call sLoadListBox(CType(lstTemp, ListBoxNC))
+            Call ArrangeListColumns(CType(lstTemp, ListBoxNC))
         End If
 
         ListBox_Variables.SelectedIndex = 0
@@ -250,7 +250,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
             Case 7
                 ' Only the selected text is passed in. The selection and caret are left as they
                 ' are.
-                Call sAlternateCase(txtTarget.SelectedText)
+                Call SwapCase(txtTarget.SelectedText)
 
             Case 8
                 strText = StringTable2.GetText(185432)

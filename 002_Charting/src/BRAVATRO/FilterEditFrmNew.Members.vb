@@ -50,14 +50,14 @@ Partial Public NotInheritable Class FilterEditFrmNew
     End Function
 
     ''' <summary>Spreads the loaded values over the number of columns that SpinBox_NumVarCols shows.</summary>
-    Private Sub sLoadListBox(ByVal list As ListBoxNC)
+    Private Sub ArrangeListColumns(ByVal list As ListBoxNC)
         Dim cols As Integer = Math.Max(CInt(SpinBox_NumVarCols.Value), 1)
         list.MultiColumn = cols > 1
         If list.MultiColumn Then list.ColumnWidth = Math.Max(list.ClientSize.Width \ cols, 1)
     End Sub
 
     ''' <summary>Swaps upper and lower case in text (the selection of the expression box).</summary>
-    Private Sub sAlternateCase(ByRef text As String)
+    Private Sub SwapCase(ByRef text As String)
         Dim chars() As Char = text.ToCharArray()
         For i As Integer = 0 To chars.Length - 1
             If Char.IsUpper(chars(i)) Then
