@@ -493,8 +493,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
             ' The missing-value entry is added after all values. It is checked only when the
             ' listed values named it.
             If hasMissing = True Then
-                Dim newIndex As Integer
-                newIndex = CheckedListBox1.Items.Add(_filterExpression)
+                CheckedListBox1.Items.Add(_filterExpression)
                 If missingSelected = True Then
                     CheckedListBox1.SetItemChecked(CheckedListBox1.Items.Count - 1, True)
                 End If

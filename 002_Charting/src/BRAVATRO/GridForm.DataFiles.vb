@@ -60,8 +60,7 @@ Namespace BRAVATRO
             ' Only when TurnOff is set is the change also pushed through the sheet's undo manager.
             If TurnOff Then
                 Dim SLI As New SetCalcAtOpeningAreaType(State)
-                Dim Retc As Boolean
-                Retc = FpSpread1.UndoManager.PerformUndoAction(SLI)
+                FpSpread1.UndoManager.PerformUndoAction(SLI)
             End If
         End Sub
 
@@ -245,7 +244,7 @@ Namespace BRAVATRO
                                 a = a & StringTable2.GetText(269601)
                                 a = a & StringTable2.GetText(269700)
                                 a = a & StringTable2.GetText(269767)
-                                Dim DR As DialogResult = MessageBox.Show(a, StringTable2.GetText(269882), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                MessageBox.Show(a, StringTable2.GetText(269882), MessageBoxButtons.OK, MessageBoxIcon.Error)
                                 If VarInfoShowingFlag = False Then
                                     SetVarInfoShowing(True)
                                 End If
@@ -276,7 +275,7 @@ Namespace BRAVATRO
                         ErrMess = StringTable2.GetText(270069) & CurrentFile.Name(0) & StringTable2.GetText(270164)
                 End Select
                 If ErrMess > "" Then
-                    Dim DR As DialogResult = MessageBox.Show(ErrMess, StringTable2.GetText(265176), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    MessageBox.Show(ErrMess, StringTable2.GetText(265176), MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If
                 ResetFileInfo()
                 ResetWorkbook()
@@ -286,7 +285,7 @@ Namespace BRAVATRO
             GrdFrmLoadedFlag = GrdFrmLoadedFlag2
             UpdateFPSVIShortFlag = UpdateFPSVIShortFlag2
             Me.Refresh()
-            Dim A1 As Boolean = FpSpread1.Focus()
+            FpSpread1.Focus()
             SetSheetTop(True)
             Cursor.Current = Cursors.Default
         End Sub

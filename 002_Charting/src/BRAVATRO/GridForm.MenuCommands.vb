@@ -49,7 +49,7 @@ Namespace BRAVATRO
                     ' The resize runs through the sheet's UndoManager rather than directly, so the
                     ' Undo command can reverse it.
                     UndoItem = New Charting.ResizeUndoAction(nDoWhatOrIndex)
-                    Dim b11 As Boolean = FpSpread1.UndoManager.PerformUndoAction(UndoItem)
+                    FpSpread1.UndoManager.PerformUndoAction(UndoItem)
 
                 Case Menu_Edit_Find.Name, Context_Edit_Find.Name : RunSpreadCommand(6)
                 Case Menu_Edit_Replace.Name, Context_Edit_Replace.Name : RunSpreadCommand(8)

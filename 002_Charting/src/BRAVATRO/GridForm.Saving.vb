@@ -14,7 +14,6 @@ Partial Public NotInheritable Class GridForm
 
     Private Function SaveCurrentFile() As Integer
 
-        Dim ExitCode As DialogResult
         Dim FileName As String
 
         Try
@@ -66,7 +65,7 @@ Partial Public NotInheritable Class GridForm
         ' Error handler
         If _isLocked = True Then
             ExportHelpers.ShowStatus(StringTable2.GetText(270267), False, False)
-            ExitCode = MessageBox.Show(StringTable2.GetText(270368), StringTable2.GetText(270498), MessageBoxButtons.OK, MessageBoxIcon.Stop)
+            MessageBox.Show(StringTable2.GetText(270368), StringTable2.GetText(270498), MessageBoxButtons.OK, MessageBoxIcon.Stop)
         End If
     End Function
     ''' <summary>

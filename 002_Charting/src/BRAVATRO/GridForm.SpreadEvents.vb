@@ -52,7 +52,7 @@ Namespace BRAVATRO
                     If SkipRangeRefresh = False Then
                         ' This is a 1-based inclusive range. For example, e.Row 4 with RowCount 3
                         ' covers rows 5 to 7.
-                        Dim IsCommitted As Boolean = ConditionChecker.TryCommitRow(e.Row + 1, e.Row + e.RowCount, e.Column + 1, e.Column + e.ColumnCount, False, False)
+                        ConditionChecker.TryCommitRow(e.Row + 1, e.Row + e.RowCount, e.Column + 1, e.Column + e.ColumnCount, False, False)
                     End If
                 End If
             End If

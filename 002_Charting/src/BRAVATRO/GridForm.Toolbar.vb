@@ -335,7 +335,7 @@ Partial Public NotInheritable Class GridForm
                     DataSheet.Columns(hit.HeaderInfo.ResizingColumn).Resizable = False
                     Dim action As ColumnWidthUndoAction2
                     action = New ColumnWidthUndoAction2(hit.HeaderInfo.ResizingColumn)
-                    Dim performed As Boolean = FpSpread1.UndoManager.PerformUndoAction(action)
+                    FpSpread1.UndoManager.PerformUndoAction(action)
                 Else
                     ' The selection is cleared before the variable name command opens.
                     DataSheet.Models.Selection.ClearSelection()

@@ -335,7 +335,7 @@ Public NotInheritable Class MaxFlowCode
                     ' Column 0 of Adjacency is written only in row 0, so the right-hand side here
                     ' is 0: for node I, the flow on arcs whose FromNode is I, minus the flow on
                     ' arcs whose ToNode is I, is at most 0.
-                    Dim Constraint As Extreme.Mathematics.Optimization.LinearConstraint = lp.AddLinearConstraint(varName, Extreme.Mathematics.Vector.Create(Coeff), Extreme.Mathematics.Optimization.ConstraintType.LessThanOrEqual, Adjacency(I, 0))
+                    lp.AddLinearConstraint(varName, Extreme.Mathematics.Vector.Create(Coeff), Extreme.Mathematics.Optimization.ConstraintType.LessThanOrEqual, Adjacency(I, 0))
 
             End Select
 

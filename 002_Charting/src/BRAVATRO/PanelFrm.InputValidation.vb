@@ -51,7 +51,7 @@ Partial Public NotInheritable Class PanelFrm
             DefaultButton = TabButton1(button)
             LayoutPanel1(button).Enabled = True
             LayoutPanel1(button).BringToFront()
-            Dim check As Boolean = LayoutPanel1(button).Focus()
+            LayoutPanel1(button).Focus()
             GetTitleLabel().Text = TabButton1(button).Text
 
             ' Every other page is disabled, so only the visible page's controls can take focus or

@@ -306,7 +306,7 @@ Public NotInheritable Class ShortestRouteCode
 
         For J = 1 To counter
             ' Variables are added in arc order, with the arc distance as the cost.
-            Dim NewVariable As Extreme.Mathematics.Optimization.LinearProgramVariable = Newx.AddVariable(Charting.StringTable2.GetText(413408) & J.ToString, C(0, J))
+            Newx.AddVariable(Charting.StringTable2.GetText(413408) & J.ToString, C(0, J))
         Next
 
         'Constraints
@@ -318,7 +318,7 @@ Public NotInheritable Class ShortestRouteCode
                 TempArray(J - 1) = C(I, J)
             Next J
             tempStr = Charting.StringTable2.GetText(2584) & I.ToString
-            Dim NewConstraint As Extreme.Mathematics.Optimization.LinearConstraint = Newx.AddLinearConstraint(tempStr, Extreme.Mathematics.Vector.Create(TempArray), CType(2, Extreme.Mathematics.Optimization.ConstraintType), C(I, 0))
+            Newx.AddLinearConstraint(tempStr, Extreme.Mathematics.Vector.Create(TempArray), CType(2, Extreme.Mathematics.Optimization.ConstraintType), C(I, 0))
 
         Next
 

@@ -305,8 +305,7 @@ Public NotInheritable Class SpreadStackDataFrm
 
 ' Reached only by GoTo from validation. It shows myErrMsg and makes no changes.
 ErrorHandler:
-        Dim myResult As DialogResult
-        myResult = MessageBox.Show(myErrMsg, "Stack Data Failed", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        MessageBox.Show(myErrMsg, "Stack Data Failed", MessageBoxButtons.OK, MessageBoxIcon.Error)
     End Sub
     ''' <summary>
     ''' Writes the stacked block. n counts output rows across all replicates and is never reset, so

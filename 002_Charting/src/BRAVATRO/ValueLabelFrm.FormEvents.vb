@@ -172,7 +172,6 @@ Partial Public NotInheritable Class ValueLabelFrm
 
     End Sub
     Private Sub OnOkClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles OkButton.Click
-        Dim RetVal As Boolean
 
         ' DialogResult is set before Close, so the caller sees OK.
         Me.DialogResult = Windows.Forms.DialogResult.OK
@@ -215,7 +214,7 @@ Partial Public NotInheritable Class ValueLabelFrm
             ' first so that the action carries the new value.
             If NewLabel <> _varInfo.ValueLabel Then
                 _varInfo.ValueLabel = NewLabel
-                RetVal = Charting.AppContext.ChartFormFactory.GetMainForm().ActiveSpread().UndoManager.PerformUndoAction(New Charting.CellRangeUndoAction(ImportSettings.VariableField.Row2, _currentIndex, _varInfo))
+                Charting.AppContext.ChartFormFactory.GetMainForm().ActiveSpread().UndoManager.PerformUndoAction(New Charting.CellRangeUndoAction(ImportSettings.VariableField.Row2, _currentIndex, _varInfo))
             End If
 
         ElseIf _formMode = 1 Then

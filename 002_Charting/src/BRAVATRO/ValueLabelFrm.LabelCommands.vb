@@ -19,7 +19,7 @@ Partial Public NotInheritable Class ValueLabelFrm
             Try
                 Dim j As Integer = 0
                 If ExportHelpers.ShowOpenDialog(fName, j, ValueModule._FileList.Value_Label) = System.Windows.Forms.DialogResult.OK Then
-                    Dim good As Boolean = LabelFile.Open(FileHelpers.StorageFormat.Text, fName, False)
+                    LabelFile.Open(FileHelpers.StorageFormat.Text, fName, False)
                     Dim Line As String
                     Dim words(0) As String
                     Dim Num As Integer
@@ -48,7 +48,7 @@ Partial Public NotInheritable Class ValueLabelFrm
                 Dim MyResponse As MsgBoxResult = MsgBox(StringTable2.GetText(175695) & FormatHelpers.AddQuotes(fName, False) & StringTable2.GetText(172067), MsgBoxStyle.OkOnly)
             End Try
             ' Close runs whether or not the read failed or the dialog was cancelled.
-            Dim ok As Boolean = LabelFile.Close()
+            LabelFile.Close()
         End If
     End Sub
 

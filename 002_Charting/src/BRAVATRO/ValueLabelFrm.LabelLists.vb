@@ -26,7 +26,7 @@ Partial Public NotInheritable Class ValueLabelFrm
                 ' afterwards when the lookup finds no program, which selects the fallback below.
                 Dim Buffer As New StringBuilder(260)
                 Dim StartDir As String = Nothing
-                Dim L As Integer = LabelHelpers.FindExecutableA(FileName, StartDir, Buffer)
+                LabelHelpers.FindExecutableA(FileName, StartDir, Buffer)
                 File.Delete(FileName)
                 If Buffer.Length > 0 Then
                     System.Diagnostics.Process.Start(Buffer.ToString())

@@ -321,7 +321,7 @@ Public NotInheritable Class ValueOrderFrm
 
         If Msg = True Then
             UndoStarted = New CellRangeUndoAction(ImportSettings.VariableField.Footer, VarC, NewVarInfo)
-            Dim UndoComplete As Boolean = GridForm.FpSpread1.UndoManager.PerformUndoAction(UndoStarted)
+            GridForm.FpSpread1.UndoManager.PerformUndoAction(UndoStarted)
         End If
 
     End Sub

@@ -525,7 +525,7 @@ Namespace BRAVATRO
                 RemoveSelectedItems()
             ElseIf (nom = SortByToolStripMenuItem.Name) Then
                 ClearItemList()
-                Dim hasFocus As Boolean = VarsListBox.Focus()
+                VarsListBox.Focus()
             ElseIf (nom = SortUpToolStripMenuItem2.Name) Then
                 ' Blocks grid sync from the draw handlers while the items are reordered.
                 _isUpdating = True

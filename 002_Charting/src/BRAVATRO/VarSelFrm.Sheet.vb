@@ -271,7 +271,7 @@ Partial Public NotInheritable Class VarSelFrm
                             index = index + 1
                             SelectedVarsListBox.SelectedItems.Add(item)
                         Case SelectMode.All
-                            Dim item_index As Integer = SelectedVarsListBox.Items.Add(item)
+                            SelectedVarsListBox.Items.Add(item)
                             SelectedVarsListBox.SelectedItems.Add(item)
                     End Select
                 End If
