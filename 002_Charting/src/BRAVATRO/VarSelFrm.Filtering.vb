@@ -99,44 +99,44 @@ Partial Public NotInheritable Class VarSelFrm
 
     Private Sub ApplyFilters(ByVal Sorted As Boolean, ByVal HideEmpty As Boolean, ByVal HideData As Boolean, ByVal HideSelected As Boolean)
         Dim i, j As Integer
-        Dim DummyVarList() As String
+        Dim SourceNames() As String
 
         If (Sorted) Then
-            DummyVarList = ColumnLabels.Clone
+            SourceNames = ColumnLabels.Clone
         Else
-            DummyVarList = ColumnNames.Clone
+            SourceNames = ColumnNames.Clone
         End If
 
-        Dim DummyVarList2() As String
+        Dim KeptNames() As String
 
         If (HideEmpty) Then
             j = 0
-            ReDim DummyVarList2(_variableCount)
+            ReDim KeptNames(_variableCount)
             For i = 1 To _variableCount
                 ' Items whose text contains string 181313 are dropped here, while the one equal to
                 ' _searchText is always kept.
-                If (InStr(DummyVarList(i), Charting.StringTable2.GetText(181313)) <= 0) Or (DummyVarList(i) = _searchText) Then
+                If (InStr(SourceNames(i), Charting.StringTable2.GetText(181313)) <= 0) Or (SourceNames(i) = _searchText) Then
                     j = j + 1
-                    DummyVarList2(j) = DummyVarList(i)
+                    KeptNames(j) = SourceNames(i)
                 End If
             Next i
             ' This trims the array to the j items that were kept. The lists are 1-based, so slot 0
             ' stays unused.
-            ReDim Preserve DummyVarList2(j)
+            ReDim Preserve KeptNames(j)
         ElseIf (HideData) Then
             j = 0
-            ReDim DummyVarList2(_variableCount)
+            ReDim KeptNames(_variableCount)
             For i = 1 To _variableCount
                 ' This keeps only the items that contain string 181313, plus the one equal to
                 ' _searchText.
-                If (InStr(DummyVarList(i), Charting.StringTable2.GetText(181313)) > 0) Or (DummyVarList(i) = _searchText) Then
+                If (InStr(SourceNames(i), Charting.StringTable2.GetText(181313)) > 0) Or (SourceNames(i) = _searchText) Then
                     j = j + 1
-                    DummyVarList2(j) = DummyVarList(i)
+                    KeptNames(j) = SourceNames(i)
                 End If
             Next i
-            ReDim Preserve DummyVarList2(j)
+            ReDim Preserve KeptNames(j)
         Else
-            DummyVarList2 = DummyVarList.Clone
+            KeptNames = SourceNames.Clone
             j = _variableCount
         End If
 
@@ -146,14 +146,14 @@ Partial Public NotInheritable Class VarSelFrm
             ' filled and is later passed as the upper bound for the refill.
             ReDim _filteredVariables(_variableCount)
             For i = 1 To j
-                If Not (SelectedVarsListBox.Items.Contains(DummyVarList2(i))) Then
+                If Not (SelectedVarsListBox.Items.Contains(KeptNames(i))) Then
                     _filteredCount = _filteredCount + 1
-                    _filteredVariables(_filteredCount) = DummyVarList2(i)
+                    _filteredVariables(_filteredCount) = KeptNames(i)
                 End If
             Next i
             ReDim Preserve _filteredVariables(_filteredCount)
         Else
-            _filteredVariables = DummyVarList2.Clone
+            _filteredVariables = KeptNames.Clone
             _filteredCount = j
         End If
 
@@ -171,25 +171,25 @@ Partial Public NotInheritable Class VarSelFrm
         Dim Index As Integer = 0
         Dim StoredSelectionListStringArray() As String
         Dim StoredDVListSortArray() As Integer
-        Dim DummyString As String
+        Dim ItemText As String
         Dim j As Integer
         With SelectedVarsListBox
             .BeginUpdate()
             NumberOfItems = .Items.Count
             ReDim StoredDVListStringArray(NumberOfItems)
             Index = 0
-            For Each DummyString In .Items
+            For Each ItemText In .Items
                 Index = Index + 1
-                StoredDVListStringArray(Index) = DummyString
-            Next DummyString
+                StoredDVListStringArray(Index) = ItemText
+            Next ItemText
 
             NumberOfSelections = .SelectedItems.Count
             ReDim StoredSelectionListStringArray(NumberOfSelections)
             Index = 0
-            For Each DummyString In .SelectedItems
+            For Each ItemText In .SelectedItems
                 Index = Index + 1
-                StoredSelectionListStringArray(Index) = DummyString
-            Next DummyString
+                StoredSelectionListStringArray(Index) = ItemText
+            Next ItemText
             .Items.Clear()
 
             If (Sort) Then
@@ -218,11 +218,11 @@ Partial Public NotInheritable Class VarSelFrm
 
             ' Saved selections are added back by their text after the list is rebuilt.
             If (NumberOfSelections > 0) Then
-                For Each DummyString In StoredSelectionListStringArray
-                    If DummyString IsNot Nothing Then
-                        .SelectedItems.Add(DummyString)
+                For Each ItemText In StoredSelectionListStringArray
+                    If ItemText IsNot Nothing Then
+                        .SelectedItems.Add(ItemText)
                     End If
-                Next DummyString
+                Next ItemText
             End If
 
             .EndUpdate()
