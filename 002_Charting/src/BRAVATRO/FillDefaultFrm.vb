@@ -22,7 +22,7 @@ Public NotInheritable Class FillDefaultFrm
 
     Private Index As Integer
     Private TempFillFormat As FillFormatStructure
-    Private TempFillStuff As FillStructure
+    Private TempFill As FillStructure
 
     Private Sub FillDefaultFrm_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         Me.BackColor = ReportSettings.ThemeColors.Bck
@@ -89,7 +89,7 @@ Public NotInheritable Class FillDefaultFrm
             Call ChartHelpers.EditFill(Btn_Fill, _fillFormat.Fill, Index)
         End If
 
-        TempFillStuff = CType(_fillFormat.Fill.Clone, FillStructure)
+        TempFill = CType(_fillFormat.Fill.Clone, FillStructure)
         RefreshPreview()
     End Sub
 
@@ -102,9 +102,9 @@ Public NotInheritable Class FillDefaultFrm
                 Else
                     Call ChartHelpers.ApplyFillStyle(1, Btn_Fill.SelectedIndex + 1, Btn_Fill, _fillFormat.Fill)
                 End If
-                ' The change-all preview draws from TempFillStuff, not _fillFormat, so it is kept
+                ' The change-all preview draws from TempFill, not _fillFormat, so it is kept
                 ' in step with each pick.
-                TempFillStuff = CType(_fillFormat.Fill.Clone, FillStructure)
+                TempFill = CType(_fillFormat.Fill.Clone, FillStructure)
             End If
         End If
         RefreshPreview()
@@ -188,7 +188,7 @@ Public NotInheritable Class FillDefaultFrm
             If Check_Fill.Checked Then
                 ' Only a single custom selection has a fill to show; groups and defaults keep the
                 ' baseline fill.
-                If Radio_SingleCustom.Checked Then TempFillFormat.Fill = TempFillStuff
+                If Radio_SingleCustom.Checked Then TempFillFormat.Fill = TempFill
             End If
 
             If Check_Transparency.Checked Then TempFillFormat.Transparency = CInt(Spin_Transparency.Value)
@@ -261,9 +261,9 @@ Public NotInheritable Class FillDefaultFrm
         Spin_Transparency.Value = _fillFormat.Transparency
 
         If _isChangeAll Then
-            ' TempFillStuff must be set before a radio is checked below, because checking a radio
-            ' raises Radio_Changed, which renders the preview from TempFillStuff.
-            TempFillStuff = CType(_fillFormat.Fill.Clone, FillStructure)
+            ' TempFill must be set before a radio is checked below, because checking a radio
+            ' raises Radio_Changed, which renders the preview from TempFill.
+            TempFill = CType(_fillFormat.Fill.Clone, FillStructure)
 
             Select Case _fillChangeAll.FillChangeType
                 Case Enums._ObjectFillChangeAllType.Groups
