@@ -318,7 +318,7 @@ Public NotInheritable Class ShortestRouteCode
                 TempArray(J - 1) = C(I, J)
             Next J
             tempStr = Charting.StringTable2.GetText(2584) & I.ToString
-            Newx.AddLinearConstraint(tempStr, Extreme.Mathematics.Vector.Create(TempArray), CType(2, Extreme.Mathematics.Optimization.ConstraintType), C(I, 0))
+            Newx.AddLinearConstraint(tempStr, Extreme.Mathematics.Vector.Create(TempArray), Extreme.Mathematics.Optimization.ConstraintType.Equal, C(I, 0))
 
         Next
 

@@ -31,7 +31,7 @@ Public NotInheritable Class SpreadStackDataFrm
         'Retrieve the grid form and position this form accordingly.
         myGridHost = AppContext.ChartFormFactory
         myGrdFrm = myGridHost.GetMainForm()
-        Call AppHelpers.PositionForm(CType(3, AppHelpers.FormPosition), myGrdFrm, Me)
+        Call AppHelpers.PositionForm(AppHelpers.FormPosition.NextToGrid, myGrdFrm, Me)
         Call myGridHost.SetFrmState(CType(myGrdFrm, GridForm))
 
         mbolFirstTime = True

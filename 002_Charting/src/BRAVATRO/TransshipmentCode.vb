@@ -330,7 +330,7 @@ Namespace BRAVATRO
                 If Node <> FromObs AndAlso Node <> ToObs Then
                     ' Each other node gets one row whose product with the flows is its outflow
                     ' minus its inflow, compared with RHS(Node) by the given constraint type.
-                    LP.AddLinearConstraint(ConstraintName, Vector.Create(Row), CType(2, ConstraintType), RHS(Node))
+                    LP.AddLinearConstraint(ConstraintName, Vector.Create(Row), ConstraintType.Equal, RHS(Node))
                 End If
             Next
             Dim Solution As Vector = LP.Solve()
