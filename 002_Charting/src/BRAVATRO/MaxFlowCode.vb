@@ -413,7 +413,7 @@ Public NotInheritable Class MaxFlowCode
                         End If
                         ReportPrinter.ApplyTabsToSelection(RulerStops(2), Section2)
                         ReportPrinter.SetPosition(Section2, 1, 1)
-                        ReportPrinter.WriteLabel(CStr(StringTable2.GetText(1007580)), StringTable2.GetText(1007580), 0, Section2)
+                        ReportPrinter.WriteLabel(StringTable2.GetText(1007580), StringTable2.GetText(1007580), 0, Section2)
                         ReportPrinter.Commit(Section2)
                         Call ReportPrinter.AddSection(66, 14, Section, SectionList)
                         ReportPrinter.WriteCell("", 0, StringTable2.GetText(81901), 0, Section2)
@@ -500,7 +500,7 @@ Public NotInheritable Class MaxFlowCode
                 End If
                 ReportPrinter.ApplyTabsToSelection(RulerStops(2), Section2)
                 ReportPrinter.SetPosition(Section2, 1, 1)
-                ReportPrinter.WriteLabel(CStr(StringTable2.GetText(681080)), StringTable2.GetText(681080), 0, Section2)
+                ReportPrinter.WriteLabel(StringTable2.GetText(681080), StringTable2.GetText(681080), 0, Section2)
                 ReportPrinter.Commit(Section2)
                 Call ReportPrinter.AddSection(66, 14, Section, SectionList)
                 ReportPrinter.WriteCell(StringTable2.GetText(1007640), 0, VarNameA(3), 0, VarNameA(1), 0, VarNameA(2), 0, Section2)

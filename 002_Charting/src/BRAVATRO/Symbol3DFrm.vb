@@ -292,7 +292,7 @@ Public NotInheritable Class Symbol3DFrm
                         _symbolSettings.BorderColor = Color.FromArgb(_savedColorArgb)
                 End Select
         End Select
-        Call RefreshSymbolPreview(CInt(1))
+        Call RefreshSymbolPreview(1)
 
     End Sub
     ''' <summary>
@@ -330,7 +330,7 @@ Public NotInheritable Class Symbol3DFrm
             If Check_BorderWidth.Checked Then maxSymbolStat2.BorderWidth = CSng(Spin_BorderWidth0.Value)
             If Check_BorderColor.Checked Then maxSymbolStat2.BorderColor = borderColorType
             If Check_BorderTransparency.Checked Then maxSymbolStat2.BorderColorTransparency = CInt(Spin_BorderColorTransparency.Value)
-            Call AxisRangeCalculator.DrawSymbolImage(CInt(0), maxSymbolStat2, PicBox_New.Image)
+            Call AxisRangeCalculator.DrawSymbolImage(0, maxSymbolStat2, PicBox_New.Image)
         End If
 
     End Sub
