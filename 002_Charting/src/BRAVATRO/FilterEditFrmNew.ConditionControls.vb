@@ -32,7 +32,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
                     FillComboBoxes()
                 End If
 
-                ' The lists are rebuilt only while _isDirty2 is set, so repeated refreshes reuse
+                ' The lists are rebuilt only while _valueListsDirty is set, so repeated refreshes reuse
                 ' them.
                 PopulateValueLists(_currentFilter.Conditions(_selectedConditionIndex))
 
@@ -107,7 +107,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
         Dim mergedTexts, dataTexts, selectedTexts As String()
         Dim mergedTextCount, dataTextCount, selectedTextCount As Integer
 
-        If _isDirty2 Then
+        If _valueListsDirty Then
 
             ReDim listItems(0)
             maxItems = ReportSettings.MaxListValues
@@ -116,7 +116,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
 
             ' The flag is cleared before the work starts, so later calls skip the rebuild until it
             ' is set again.
-            _isDirty2 = False
+            _valueListsDirty = False
 
             ' Lets pending window messages run before the wait cursor appears and the long read
             ' begins.

@@ -163,7 +163,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
                         _selectedConditionIndex = 1
                     End If
 
-                    _isDirty2 = True
+                    _valueListsDirty = True
 
                     RefreshConditionControls()
                     _isEditing = False
@@ -245,7 +245,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
         ' it selects counts as newly selected, so its value lists are rebuilt.
         _currentFilter.ConditionCombineType = If(RB_Any.Checked, CombineType.OrType, CombineType.AndType)
         _selectedConditionIndex = 0
-        _isDirty2 = True
+        _valueListsDirty = True
         LoadConditionList()
     End Sub
 

@@ -106,7 +106,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
             .ConditionString = ConditionChecker.BuildFilterCondition(_currentFilter.Conditions(_selectedConditionIndex), ImportSettings.ConditionFormat.List)
         End With
 
-        _isDirty2 = True
+        _valueListsDirty = True
 
         Call RefreshConditionControls()
     End Function

@@ -40,7 +40,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
     ''' checked value list from the condition's column.
     ''' </summary>
     Private Sub FillComboBoxes()
-        _isDirty2 = True
+        _valueListsDirty = True
         _comboBoxesFilled = True
     End Sub
 

@@ -148,7 +148,7 @@ Partial Public NotInheritable Class FilterEditFrmNew
     ''' The value list's missing-value entry, the missing token that BuildFilterString writes for it.
     ''' </summary>
     Private _filterExpression As String = StringTable2.GetText(175844)
-    Private _isDirty2 As Boolean
+    Private _valueListsDirty As Boolean
     Private _isListMode As Boolean
     Private _conditionKind As Global.Charting.ValueModule.DataKind
     Private _conditionCount As Integer
