@@ -46,8 +46,8 @@ Namespace BRAVATRO
             ' The loaded flag is cleared while the check boxes and menus change, so handlers that
             ' test it treat these as programmatic changes. The previous value is restored
             ' afterwards, not True, so a caller that had already cleared it keeps it cleared.
-            Dim GrdFrmLoadedFlag2 As Boolean
-            GrdFrmLoadedFlag2 = GrdFrmLoadedFlag
+            Dim SavedLoadedFlag As Boolean
+            SavedLoadedFlag = GrdFrmLoadedFlag
             GrdFrmLoadedFlag = False
             Option_CalcAtOpening.Checked = State
             TransformTable.CalcAtOpening = State
@@ -56,7 +56,7 @@ Namespace BRAVATRO
             Menu_Data_Variables_CalcAtOpening.Checked = State
             Menu_Data_Transformations_RecalcAll.Enabled = Not State
             Context_Edit_Transformations_RecalcAll.Enabled = Not State
-            GrdFrmLoadedFlag = GrdFrmLoadedFlag2
+            GrdFrmLoadedFlag = SavedLoadedFlag
             ' Only when TurnOff is set is the change also pushed through the sheet's undo manager.
             If TurnOff Then
                 Dim SLI As New SetCalcAtOpeningAreaType(State)
@@ -175,11 +175,11 @@ Namespace BRAVATRO
         Friend Sub LoadFileInfo(Optional ByVal InBackground As Boolean = False)
             Dim a As String
             Dim I1 As Integer
-            Dim GrdFrmLoadedFlag2 As Boolean
+            Dim SavedLoadedFlag As Boolean
             Dim UpdateFPSVIShortFlag2 As Boolean
             ' Both flags are saved and cleared so events fired during loading are ignored. They
             ' are restored after the Try, whether the open succeeds, is cancelled or fails.
-            GrdFrmLoadedFlag2 = GrdFrmLoadedFlag
+            SavedLoadedFlag = GrdFrmLoadedFlag
             UpdateFPSVIShortFlag2 = UpdateFPSVIShortFlag
             GrdFrmLoadedFlag = False
             UpdateFPSVIShortFlag = False
@@ -282,7 +282,7 @@ Namespace BRAVATRO
             End Try
             ' This runs after success, cancel and error alike.
             ExportHelpers.UndoRedoDemand()
-            GrdFrmLoadedFlag = GrdFrmLoadedFlag2
+            GrdFrmLoadedFlag = SavedLoadedFlag
             UpdateFPSVIShortFlag = UpdateFPSVIShortFlag2
             Me.Refresh()
             FpSpread1.Focus()
