@@ -21,7 +21,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
 
 
 
-    Private _handlersWired2 As Boolean
+    Private _buttonHandlersWired As Boolean
 
 #End Region
 
@@ -218,7 +218,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
         SpinBoxNCSymbolCount.Enabled = False
         ' Handlers are attached only on the first call. Later calls go straight to refreshing the
         ' images, so a button never gets a second copy of each handler.
-        If _handlersWired2 = False Then
+        If _buttonHandlersWired = False Then
 
             Dim i As Integer
 
@@ -229,7 +229,7 @@ Partial Public NotInheritable Class SymbolFormatFrm
             Next i
         End If
 
-        _handlersWired2 = True
+        _buttonHandlersWired = True
         UpdateButtonImages()
     End Sub
 
