@@ -176,11 +176,11 @@ Namespace BRAVATRO
             Dim a As String
             Dim I1 As Integer
             Dim SavedLoadedFlag As Boolean
-            Dim UpdateFPSVIShortFlag2 As Boolean
+            Dim SavedUpdateShortFlag As Boolean
             ' Both flags are saved and cleared so events fired during loading are ignored. They
             ' are restored after the Try, whether the open succeeds, is cancelled or fails.
             SavedLoadedFlag = GrdFrmLoadedFlag
-            UpdateFPSVIShortFlag2 = UpdateFPSVIShortFlag
+            SavedUpdateShortFlag = UpdateFPSVIShortFlag
             GrdFrmLoadedFlag = False
             UpdateFPSVIShortFlag = False
             Cursor.Current = Cursors.WaitCursor
@@ -283,7 +283,7 @@ Namespace BRAVATRO
             ' This runs after success, cancel and error alike.
             ExportHelpers.UndoRedoDemand()
             GrdFrmLoadedFlag = SavedLoadedFlag
-            UpdateFPSVIShortFlag = UpdateFPSVIShortFlag2
+            UpdateFPSVIShortFlag = SavedUpdateShortFlag
             Me.Refresh()
             FpSpread1.Focus()
             SetSheetTop(True)
