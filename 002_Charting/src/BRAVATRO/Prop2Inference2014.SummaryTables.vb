@@ -196,10 +196,6 @@ Partial Public NotInheritable Class Prop2Inference2014
 
         'Load data into array
         Dim r As Integer = 0
-        Dim Test1 As String = "P[1]/(1-P[0])"
-        If _columnIndex Then
-            Test1 = ""
-        End If
         '##############################################################################################################
         If _options.ShowRiskRatio Then
             r = r + 1
