@@ -93,11 +93,11 @@ Namespace BRAVATRO
             Else
                 ' With no recognised prefix and no forced Type, the formula editor opens; its If-Then
                 ' and Recode buttons hand the formula on to that editor; OK or Cancel opens nothing more.
-                Dim TI3 As ImportSettings.VarInfoResult = AppContext.ChartFormFactory.TransInfo.EditTransform(TransColumn)
-                If TI3.VarInfoModificationCode = ImportSettings.VarTypeEnum.NewIfThenTransformation Then
-                    AppContext.ChartFormFactory.LogTrans.ShowForTransform(Me, TI3.Transform, TransColumn)
-                ElseIf TI3.VarInfoModificationCode = ImportSettings.VarTypeEnum.NewRecodeTransformation Then
-                    AppContext.ChartFormFactory.LogTrans.ShowForVariable(Me, TI3.Transform, TransColumn)
+                Dim EditResult As ImportSettings.VarInfoResult = AppContext.ChartFormFactory.TransInfo.EditTransform(TransColumn)
+                If EditResult.VarInfoModificationCode = ImportSettings.VarTypeEnum.NewIfThenTransformation Then
+                    AppContext.ChartFormFactory.LogTrans.ShowForTransform(Me, EditResult.Transform, TransColumn)
+                ElseIf EditResult.VarInfoModificationCode = ImportSettings.VarTypeEnum.NewRecodeTransformation Then
+                    AppContext.ChartFormFactory.LogTrans.ShowForVariable(Me, EditResult.Transform, TransColumn)
                 End If
             End If
         End Sub

@@ -114,10 +114,10 @@ Partial Public NotInheritable Class GridForm
                 ' A recent item runs only when its name segment starts with the expected
                 ' 4-character text. Otherwise the click does nothing.
                 If Microsoft.VisualBasic.Strings.Left(Temp(T0), 4) = StringTable2.GetText(265197) Then
-                    Dim Temp1 As Integer : Temp1 = Array.IndexOf(_recentFileItems, Sender)
+                    Dim RecentIndex As Integer : RecentIndex = Array.IndexOf(_recentFileItems, Sender)
                     ' Recent items 1 to 8 map to routines 3 to 10. For example, Last3 gives index
                     ' 3 and calls FileSubs(5).
-                    FileSubs(Temp1 + 2)
+                    FileSubs(RecentIndex + 2)
                 End If
             Case Menu_File_Save.Name : FileSubs(11)
             Case Menu_File_SaveAs.Name : FileSubs(12)
@@ -147,10 +147,10 @@ Partial Public NotInheritable Class GridForm
             Case Else
                 Dim T0 As Integer, Temp() As String : T0 = LineParser.GetColumnCount(CType(Sender, ToolStripMenuItem).Name, StringTable2.GetText(77092), Temp)
                 If Microsoft.VisualBasic.Strings.Left(Temp(T0), 6) = StringTable2.GetText(262569) Then
-                    Dim Temp1 As Integer : Temp1 = Array.IndexOf(_exampleMenuItems, Sender)
+                    Dim ExampleIndex As Integer : ExampleIndex = Array.IndexOf(_exampleMenuItems, Sender)
                     ' Example items 1 to 20 map to routines 22 to 41. For example, item 1 calls
                     ' FileSubs(22).
-                    FileSubs(Temp1 + 21)
+                    FileSubs(ExampleIndex + 21)
                 End If
         End Select
     End Sub

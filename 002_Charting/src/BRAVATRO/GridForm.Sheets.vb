@@ -171,20 +171,18 @@ Partial Public NotInheritable Class GridForm
 	' Reset button
     Public Sub ResetWorkbook()
 
-        Dim tmp As Boolean
-        Dim tmp2 As Boolean
+        Dim SavedLoadedFlag As Boolean
         Dim rowlabelwidth As Integer
 
         ' The loaded flag is saved here so it can be restored after the reset whether or not it
         ' fails.
-        tmp = GrdFrmLoadedFlag
-        tmp2 = VarInfoShowingFlag
+        SavedLoadedFlag = GrdFrmLoadedFlag
 
         rowlabelwidth = CInt(FpSpread2.ActiveSheet.RowHeader.Columns(0).Width)
 
         Try
 
-            ' The loaded flag is held False while the sheets are rebuilt. It is restored from tmp
+            ' The loaded flag is held False while the sheets are rebuilt. It is restored from SavedLoadedFlag
             ' after the Try, so a failed reset still gets it back.
             GrdFrmLoadedFlag = False
 
@@ -268,8 +266,8 @@ Partial Public NotInheritable Class GridForm
         Call FpSpread1.Focus()
 
 
-        ' set the tmp back
-        GrdFrmLoadedFlag = tmp
+        ' set the SavedLoadedFlag back
+        GrdFrmLoadedFlag = SavedLoadedFlag
 
     End Sub
 	
