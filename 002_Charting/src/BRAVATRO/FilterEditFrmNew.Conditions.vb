@@ -225,11 +225,11 @@ Partial Public NotInheritable Class FilterEditFrmNew
         ' not used.
         Select Case MenuText
             Case Me.Btn_NewListCondition.Name
-                Dim CompleteVar As Boolean = Me.CheckedListBox1.Focus
+                Me.CheckedListBox1.Focus()
             Case Me.Btn_NewRangeCondition.Name
-                Dim consts As Boolean = ComboBox_RangeVal1.Focus
+                ComboBox_RangeVal1.Focus()
             Case Me.Btn_NewAdvancedCondition.Name
-                Dim adv As Boolean = TextBox_AdvancedFilter.Focus
+                TextBox_AdvancedFilter.Focus()
         End Select
 
 

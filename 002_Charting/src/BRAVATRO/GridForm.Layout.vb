@@ -49,7 +49,7 @@ Partial Public NotInheritable Class GridForm
             DataSheet.ActiveRowIndex = VarInfoSheet.ActiveColumnIndex
          End If
          ' Focus is called for its effect. The result is not used.
-         Dim HasFocus As Boolean = FpSpread2.Focus
+         FpSpread2.Focus()
          UpdateFPSVIShortFlag = True
       Else
          UpdateFPSVIShortFlag = False
@@ -64,7 +64,7 @@ Partial Public NotInheritable Class GridForm
          VariableInfoMenuItem.Checked = False
          ShortVIBar.Visible = False
          VarInfoSheet.RowHeader.Columns(0).Width = FindRowLabelWidth
-         Dim HasFocus As Boolean = FpSpread1.Focus
+         FpSpread1.Focus()
       End If
 
    End Sub

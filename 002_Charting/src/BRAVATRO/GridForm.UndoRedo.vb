@@ -197,7 +197,7 @@ CheckUndoList:
                 ' another, so none is left on top of the undo list. If the list empties, the
                 ' restart takes the empty-list branch.
                 While UndoCommand.GetType Is GetType(CellTextUndoAction2)
-                    Dim undone As Boolean = UndoCommand.Undo(UndoCommand)
+                    UndoCommand.Undo(UndoCommand)
                     FpSpread1.UndoManager.UndoList.Remove(UndoCommand)
                     ' Inserting at Count - 1 places the action just below the current top of the
                     ' redo list, not on top of it.
@@ -210,12 +210,12 @@ CheckUndoList:
                 End While
 
                 If UndoCommand.GetType Is GetType(MultiRangeTransformUndoAction) Then
-                    Dim undone As Boolean = UndoCommand.Undo(UndoCommand)
+                    UndoCommand.Undo(UndoCommand)
                     FpSpread1.UndoManager.UndoList.Remove(UndoCommand)
                     FpSpread1.UndoManager.RedoList.Insert(FpSpread1.UndoManager.RedoList.Count - 1, UndoCommand)
                     GoTo CheckUndoList
                 ElseIf UndoCommand.GetType Is GetType(ReplaceUndoAction) Then
-                    Dim undone As Boolean = UndoCommand.Undo(UndoCommand)
+                    UndoCommand.Undo(UndoCommand)
                     FpSpread1.UndoManager.UndoList.Remove(UndoCommand)
                     FpSpread1.UndoManager.RedoList.Insert(FpSpread1.UndoManager.RedoList.Count - 1, UndoCommand)
                     GoTo CheckUndoList
@@ -308,7 +308,7 @@ CheckUndoList:
                     ' again and moved back below the top of the undo list. The check then restarts
                     ' from the undo side.
                     Do While RedoCommand.GetType Is GetType(CellTextUndoAction2)
-                        Dim UndoneRedo As Boolean = RedoCommand.PerformUndoAction(RedoCommand)
+                        RedoCommand.PerformUndoAction(RedoCommand)
                         FpSpread1.UndoManager.RedoList.Remove(RedoCommand)
                         FpSpread1.UndoManager.UndoList.Insert(FpSpread1.UndoManager.UndoList.Count - 1, RedoCommand)
                         If FpSpread1.UndoManager.RedoList.Count > 0 Then
@@ -318,12 +318,12 @@ CheckUndoList:
                         End If
                     Loop
                     If RedoCommand.GetType Is GetType(MultiRangeTransformUndoAction) Then
-                        Dim UndoneRedo As Boolean = RedoCommand.PerformUndoAction(RedoCommand)
+                        RedoCommand.PerformUndoAction(RedoCommand)
                         FpSpread1.UndoManager.RedoList.Remove(RedoCommand)
                         FpSpread1.UndoManager.UndoList.Insert(FpSpread1.UndoManager.UndoList.Count - 1, RedoCommand)
                         GoTo CheckUndoList
                     ElseIf RedoCommand.GetType Is GetType(ReplaceUndoAction) Then
-                        Dim UndoneRedo As Boolean = RedoCommand.PerformUndoAction(RedoCommand)
+                        RedoCommand.PerformUndoAction(RedoCommand)
                         FpSpread1.UndoManager.RedoList.Remove(RedoCommand)
                         FpSpread1.UndoManager.UndoList.Insert(FpSpread1.UndoManager.UndoList.Count - 1, RedoCommand)
                         GoTo CheckUndoList

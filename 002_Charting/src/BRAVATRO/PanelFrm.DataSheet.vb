@@ -77,19 +77,19 @@ Partial Public Class PanelFrm
                 ' cannot be undone.
                 Case cMnuPanelCut.Name
                     save_clp = New FarPoint.Win.Spread.UndoRedo.ClipboardCutUndoAction
-                    Dim bln As Boolean = Spreadsheet(_sheetIndex).UndoManager.PerformUndoAction(save_clp)
+                    Spreadsheet(_sheetIndex).UndoManager.PerformUndoAction(save_clp)
                 Case cMnuPanelCopy.Name
                     Spreadsheet(_sheetIndex).Sheets(0).ClipboardCopy()
                 Case cMnuPanelPaste.Name
                     load_clp = New FarPoint.Win.Spread.UndoRedo.ClipboardPasteUndoAction
-                    Dim bln As Boolean = Spreadsheet(_sheetIndex).UndoManager.PerformUndoAction(load_clp)
+                    Spreadsheet(_sheetIndex).UndoManager.PerformUndoAction(load_clp)
                 Case cMnuPanelAutoSum.Name
                     autoSum = New Charting.SelectionUndoAction3(Spreadsheet(_sheetIndex).Sheets(0))
-                    Dim bln As Boolean = Spreadsheet(_sheetIndex).UndoManager.PerformUndoAction(autoSum)
+                    Spreadsheet(_sheetIndex).UndoManager.PerformUndoAction(autoSum)
                 Case cMnuPanelUndo.Name
-                    Dim bln As Boolean = Spreadsheet(_sheetIndex).UndoManager.Undo
+                    Spreadsheet(_sheetIndex).UndoManager.Undo()
                 Case cMnuPanelRedo.Name
-                    Dim bln As Boolean = Spreadsheet(_sheetIndex).UndoManager.Redo
+                    Spreadsheet(_sheetIndex).UndoManager.Redo()
                 Case cMnuPanelReset.Name  '"&Reset Sheet"
                     ResetSheet(_sheetIndex)
             End Select
