@@ -177,7 +177,6 @@ Partial Public NotInheritable Class FilterEditFrmNew
     End Sub
 
     Private Sub HandleConditionButtonClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Btn_NewListCondition.Click, Btn_NewListCondition2.Click, Btn_NewRangeCondition.Click, Btn_NewRangeCondition2.Click, Btn_NewAdvancedCondition.Click, Btn_NewAdvancedCondition2.Click
-        Dim Message As String = ""
         Dim MenuText As String
 
         ' The sender's Name tells which add button was clicked.

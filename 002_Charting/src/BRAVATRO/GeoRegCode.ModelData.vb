@@ -4,7 +4,6 @@ Partial Public NotInheritable Class GeoRegCode
                         ByRef SMInfo As GeoSubModelType)
 
 
-        Dim ErrCode As String = ""
         Dim I As Integer, J As Integer, K As Integer, N As Integer, X As Double
         'Put data into _dataPoints() for vectors of independent and dependent variables
         'Xt1,Xt2,...,Xtn,Y Missing values are not allowed.

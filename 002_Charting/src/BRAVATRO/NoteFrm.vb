@@ -74,7 +74,7 @@ Public Class NoteFrm
         TextBox_Note.Text = VarInfo.Note
         Label_Info.Text = StringTable2.GetText(285214)
         ' Blocks until closed; the note is stored only through Btn_OK_Click.
-        Dim answer As DialogResult = Me.ShowDialog
+        Me.ShowDialog()
 
     End Sub
 

@@ -60,7 +60,6 @@ Partial Public NotInheritable Class Props2corr2014
 
         'Calculate Alpha
         Totals.Counts.Alpha = 1.0# - MathHelper.ReadDouble(CellGrid(5).Values(0)) / 100.0#
-        Dim T7 As Double = Totals.Settings.Active
         'Calculate P0
         Totals.H0P = MathHelper.ReadDouble(CellGrid(6).Values(0))
 

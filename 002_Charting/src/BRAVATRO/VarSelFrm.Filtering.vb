@@ -241,7 +241,6 @@ Partial Public NotInheritable Class VarSelFrm
         Dim TotalSize As Integer = DVListBox.Items.Count
         With DVListBox
             Dim ListBoxHeight As Integer = DVListBox.DisplayRectangle.Height
-            Dim ListBoxWidth As Integer = DVListBox.DisplayRectangle.Width
 
             Dim ItemHeight As Integer = DVListBox.ItemHeight
             ' Division by ItemHeight gives whole rows per column, and rows that are only partly
