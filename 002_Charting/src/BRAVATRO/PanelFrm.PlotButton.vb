@@ -17,13 +17,13 @@ Partial Public NotInheritable Class PanelFrm
 		
 		Dim index As Integer
 		Dim PlotType As Integer
-		Dim FormName2 As ScatterPlotFrm1
-		Dim FormName1 As ScatterPlotErrorFrm
-		Dim FormName3 As ScatterPlot3DFrm
-		Dim FormName34 As SurfacePlot3DFrm
-		Dim FormName5 As HistogramFrm
-		Dim FormName21 As ContourPlotFrm
-		Dim FormName9 As MosaicPlotFrm
+		Dim ScatterDialog As ScatterPlotFrm1
+		Dim ScatterErrorDialog As ScatterPlotErrorFrm
+		Dim Scatter3DDialog As ScatterPlot3DFrm
+		Dim Surface3DDialog As SurfacePlot3DFrm
+		Dim HistogramDialog As HistogramFrm
+		Dim ContourDialog As ContourPlotFrm
+		Dim MosaicDialog As MosaicPlotFrm
 		
 		'  Set variables
 		index = Array.IndexOf(Button1, xHandler)
@@ -39,12 +39,12 @@ Partial Public NotInheritable Class PanelFrm
 				
 				Case 46 ' Scatter
 					Cursor.Current = Cursors.WaitCursor
-					' ScatterPlotFrm1 used as a value is the form's default instance, so FormName2
+					' ScatterPlotFrm1 used as a value is the form's default instance, so ScatterDialog
 					' and ScatterPlotFrm1 below refer to the same form. Everything the dialog
 					' needs at load has to be assigned before ShowDialog.
-					FormName2 = ScatterPlotFrm1
-					FormName2.Frm.SPL.GraphicsInitType = 1
-					FormName2.Frm.InString = Records(index).FilespecArray(0)
+					ScatterDialog = ScatterPlotFrm1
+					ScatterDialog.Frm.SPL.GraphicsInitType = 1
+					ScatterDialog.Frm.InString = Records(index).FilespecArray(0)
 					' An exception anywhere in this block ends it without saving anything back,
 					' and Dispose below still runs.
 					Try
@@ -92,9 +92,9 @@ Partial Public NotInheritable Class PanelFrm
 				Case 54
 					
 					Cursor.Current = Cursors.WaitCursor
-					FormName1 = ScatterPlotErrorFrm
-					FormName1.Frm.SPL.GraphicsInitType = 1
-					FormName1.Frm.InString = Records(index).FilespecArray(0)
+					ScatterErrorDialog = ScatterPlotErrorFrm
+					ScatterErrorDialog.Frm.SPL.GraphicsInitType = 1
+					ScatterErrorDialog.Frm.InString = Records(index).FilespecArray(0)
 					
 					Try
 						
@@ -201,9 +201,9 @@ Partial Public NotInheritable Class PanelFrm
 				Case 52
 					
 					Cursor.Current = Cursors.WaitCursor
-					FormName3 = ScatterPlot3DFrm
-					FormName3.Frm.SPL.GraphicsInitType = 1
-					FormName3.Frm.InString = Records(index).FilespecArray(0)
+					Scatter3DDialog = ScatterPlot3DFrm
+					Scatter3DDialog.Frm.SPL.GraphicsInitType = 1
+					Scatter3DDialog.Frm.InString = Records(index).FilespecArray(0)
 					
 					Try
 						
@@ -238,9 +238,9 @@ Partial Public NotInheritable Class PanelFrm
 					
 				Case 53
 					Cursor.Current = Cursors.WaitCursor
-					FormName34 = SurfacePlot3DFrm
-					FormName34.Frm.SPL.GraphicsInitType = 1
-					FormName34.Frm.InString = Records(index).FilespecArray(0)
+					Surface3DDialog = SurfacePlot3DFrm
+					Surface3DDialog.Frm.SPL.GraphicsInitType = 1
+					Surface3DDialog.Frm.InString = Records(index).FilespecArray(0)
 					Try
 						With Records(index)
 							SurfacePlot3DFrm.Frm.SPL.PlotSubType = .PlotSubType
@@ -342,100 +342,100 @@ Partial Public NotInheritable Class PanelFrm
 					
 				Case 73
 					Cursor.Current = Cursors.WaitCursor
-					Dim FormName17 As ParetoFrm = ParetoFrm
+					Dim ParetoDialog As ParetoFrm = ParetoFrm
 					' The Pareto dialog gets no plot subtype from the record. Only FormType, the
 					' init type and the data reference are set.
-					FormName17.FormType = Enums._FormType.ParetoFrm
-					FormName17.Frm.SPL.GraphicsInitType = 1
-					FormName17.Frm.InString = Records(index).FilespecArray(0)
+					ParetoDialog.FormType = Enums._FormType.ParetoFrm
+					ParetoDialog.Frm.SPL.GraphicsInitType = 1
+					ParetoDialog.Frm.InString = Records(index).FilespecArray(0)
 					Try
 						ReportSettings.InputOK = Records(index).InputOK > 0
 						If ReportSettings.InputOK Then ReportSettings.CheckListboxVal = Records(Records(index).InputOK).FilespecArray(0)
 						' Open dialog
 						Dim rv As DialogResult
-						rv = FormName17.ShowDialog
+						rv = ParetoDialog.ShowDialog
 						' If user clicked OK, Save Cancel setting
-						If Not (FormName17.Cancelled) Then
+						If Not (ParetoDialog.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
-							Records(index).FilespecArray(0) = FormName17.Frm.InString
+							Records(index).FilespecArray(0) = ParetoDialog.Frm.InString
 						End If
 					Catch
 					End Try
-					FormName17.Dispose()
-					FormName17 = Nothing
+					ParetoDialog.Dispose()
+					ParetoDialog = Nothing
 					
 				Case 71, 72
 					Cursor.Current = Cursors.WaitCursor
-					Dim FormName20 As BarChartFrm = BarChartFrm
+					Dim BarChartDialog As BarChartFrm = BarChartFrm
 					' Ids 71 and 72 open the same BarChartFrm and differ only in FormType. Here
 					' the record's PlotSubType goes into BarChart.PlotType, not into SPL.PlotSubType.
 					Select Case PlotType
 						Case 71
-							FormName20.FormType = Enums._FormType.BarChartFrm1
+							BarChartDialog.FormType = Enums._FormType.BarChartFrm1
 						Case 72
-							FormName20.FormType = Enums._FormType.BarChartFrm2
+							BarChartDialog.FormType = Enums._FormType.BarChartFrm2
 					End Select
-					FormName20.BarChart.PlotType = Records(index).PlotSubType
-					FormName20.PlotIn.SPL.GraphicsInitType = 1
-					FormName20.PlotIn.InString = Records(index).FilespecArray(0)
+					BarChartDialog.BarChart.PlotType = Records(index).PlotSubType
+					BarChartDialog.PlotIn.SPL.GraphicsInitType = 1
+					BarChartDialog.PlotIn.InString = Records(index).FilespecArray(0)
 					Try
 						ReportSettings.InputOK = Records(index).InputOK > 0
 						If ReportSettings.InputOK Then ReportSettings.CheckListboxVal = Records(Records(index).InputOK).FilespecArray(0)
 						' Open dialog
 						Dim rv As DialogResult
-						rv = FormName20.ShowDialog
+						rv = BarChartDialog.ShowDialog
 						' If user clicked OK, Save Cancel setting
-						If Not (FormName20.Cancelled) Then
+						If Not (BarChartDialog.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
-							Records(index).FilespecArray(0) = FormName20.PlotIn.InString
+							Records(index).FilespecArray(0) = BarChartDialog.PlotIn.InString
 						End If
 					Catch
 					End Try
-					FormName20.Dispose()
-					FormName20 = Nothing
+					BarChartDialog.Dispose()
+					BarChartDialog = Nothing
 					
 				Case 56, 57
 					Cursor.Current = Cursors.WaitCursor
-					Dim FormName22 As BarChart3DFrm = BarChart3DFrm
+					Dim BarChart3DDialog As BarChart3DFrm = BarChart3DFrm
 					' Ids 56 and 57 share BarChart3DFrm in the same way, differing only in
 					' FormType.
 					Select Case PlotType
 						Case 56
-							FormName22.FormType = Enums._FormType.BarChart3DFrm1
+							BarChart3DDialog.FormType = Enums._FormType.BarChart3DFrm1
 						Case 57
-							FormName22.FormType = Enums._FormType.BarChart3DFrm2
+							BarChart3DDialog.FormType = Enums._FormType.BarChart3DFrm2
 					End Select
-					FormName22.Plot.PlotType = Records(index).PlotSubType
-					FormName22.Frm.SPL.GraphicsInitType = 1
-					FormName22.Frm.InString = Records(index).FilespecArray(0)
+					BarChart3DDialog.Plot.PlotType = Records(index).PlotSubType
+					BarChart3DDialog.Frm.SPL.GraphicsInitType = 1
+					BarChart3DDialog.Frm.InString = Records(index).FilespecArray(0)
 					Try
 						ReportSettings.InputOK = Records(index).InputOK > 0
 						If ReportSettings.InputOK Then ReportSettings.CheckListboxVal = Records(Records(index).InputOK).FilespecArray(0)
 						' Open dialog
 						Dim rv As DialogResult
-						rv = FormName22.ShowDialog
+						rv = BarChart3DDialog.ShowDialog
 						' If user clicked OK, Save Cancel setting
-						If Not (FormName22.Cancelled) Then
+						If Not (BarChart3DDialog.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
-							Records(index).FilespecArray(0) = FormName22.Frm.InString
+							Records(index).FilespecArray(0) = BarChart3DDialog.Frm.InString
 						End If
 					Catch
 					End Try
-					FormName22.Dispose()
-					FormName22 = Nothing
+					BarChart3DDialog.Dispose()
+					BarChart3DDialog = Nothing
 					
 				Case 86
 					
 					Cursor.Current = Cursors.WaitCursor
-					FormName9 = MosaicPlotFrm
-					FormName9.FormType = Enums._FormType.MosaicPlotFrm
-					FormName9.Plot.PlotType = Records(index).PlotSubType
-					FormName9.Frm.SPL.GraphicsInitType = 1
+					MosaicDialog = MosaicPlotFrm
+					MosaicDialog.FormType = Enums._FormType.MosaicPlotFrm
+					MosaicDialog.Plot.PlotType = Records(index).PlotSubType
+					MosaicDialog.Frm.SPL.GraphicsInitType = 1
 					
-					FormName9.Frm.InString = Records(index).FilespecArray(0)
+					MosaicDialog.Frm.InString = Records(index).FilespecArray(0)
 					
 					Try
 						ReportSettings.InputOK = Records(index).InputOK > 0
@@ -443,67 +443,67 @@ Partial Public NotInheritable Class PanelFrm
 						
 						' Open dialog
 						Dim rv As DialogResult
-						rv = FormName9.ShowDialog()
+						rv = MosaicDialog.ShowDialog()
 						
 						' If user clicked OK, Save Cancel setting
-						If Not (FormName9.Cancelled) Then
+						If Not (MosaicDialog.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
-							Records(index).FilespecArray(0) = FormName9.Frm.InString
+							Records(index).FilespecArray(0) = MosaicDialog.Frm.InString
 						End If
 					Catch
 					End Try
-					FormName9.Dispose()
-					FormName9 = Nothing
+					MosaicDialog.Dispose()
+					MosaicDialog = Nothing
 					
 				' Fourteen plot ids share BoxPlotFrm, and FormType picks the variant. An odd id
 				' selects the Frm1 type and the following even id the Frm2 type; for example, 63
 				' gives DensityPlotFrm1 and 64 gives DensityPlotFrm2.
 				Case 61, 63, 65, 67, 81, 69, 62, 64, 66, 68, 82, 70, 95, 96
 					Cursor.Current = Cursors.WaitCursor
-					Dim FormName19 As BoxPlotFrm = BoxPlotFrm
+					Dim BoxPlotDialog As BoxPlotFrm = BoxPlotFrm
 					Select Case PlotType
 						Case 61
-							FormName19.FormType = Enums._FormType.BoxPlotFrm1
+							BoxPlotDialog.FormType = Enums._FormType.BoxPlotFrm1
 						Case 63
-							FormName19.FormType = Enums._FormType.DensityPlotFrm1
+							BoxPlotDialog.FormType = Enums._FormType.DensityPlotFrm1
 						Case 65
-							FormName19.FormType = Enums._FormType.DotPlotFrm1
+							BoxPlotDialog.FormType = Enums._FormType.DotPlotFrm1
 						Case 67
-							FormName19.FormType = Enums._FormType.ErrorBarFrm1
+							BoxPlotDialog.FormType = Enums._FormType.ErrorBarFrm1
 						Case 81
-							FormName19.FormType = Enums._FormType.HistogramFrm1
+							BoxPlotDialog.FormType = Enums._FormType.HistogramFrm1
 						Case 69
-							FormName19.FormType = Enums._FormType.PercentileFrm1
+							BoxPlotDialog.FormType = Enums._FormType.PercentileFrm1
 						Case 95
-							FormName19.FormType = Enums._FormType.ComboFrm1
+							BoxPlotDialog.FormType = Enums._FormType.ComboFrm1
 						Case 62
-							FormName19.FormType = Enums._FormType.BoxPlotFrm2
+							BoxPlotDialog.FormType = Enums._FormType.BoxPlotFrm2
 						Case 64
-							FormName19.FormType = Enums._FormType.DensityPlotFrm2
+							BoxPlotDialog.FormType = Enums._FormType.DensityPlotFrm2
 						Case 66
-							FormName19.FormType = Enums._FormType.DotPlotFrm2
+							BoxPlotDialog.FormType = Enums._FormType.DotPlotFrm2
 						Case 68
-							FormName19.FormType = Enums._FormType.ErrorBarFrm2
+							BoxPlotDialog.FormType = Enums._FormType.ErrorBarFrm2
 						Case 82
-							FormName19.FormType = Enums._FormType.HistogramFrm2
+							BoxPlotDialog.FormType = Enums._FormType.HistogramFrm2
 						Case 70
-							FormName19.FormType = Enums._FormType.PercentileFrm2
+							BoxPlotDialog.FormType = Enums._FormType.PercentileFrm2
 						Case 96
-							FormName19.FormType = Enums._FormType.ComboFrm2
+							BoxPlotDialog.FormType = Enums._FormType.ComboFrm2
 					End Select
 					' For ProcIdNum 391 or 392, the Y error input type comes from record slot 25
 					' and ProcDataInputType is set to 4. Otherwise ProcDataInputType keeps
 					' whatever the form starts with.
 					If ProcIdNum = 391 Or ProcIdNum = 392 Then
-						FormName19.BPStructureIn.SPL.ProcDataInputType = 4
-						FormName19.BPStructureIn.SPL.YErrorInputType = Records(25).FilespecArray(0)
+						BoxPlotDialog.BPStructureIn.SPL.ProcDataInputType = 4
+						BoxPlotDialog.BPStructureIn.SPL.YErrorInputType = Records(25).FilespecArray(0)
 					Else
-						FormName19.BPStructureIn.SPL.YErrorInputType = 1
+						BoxPlotDialog.BPStructureIn.SPL.YErrorInputType = 1
 					End If
-					FormName19.BPStructureIn.SPL.GraphicsInitType = 1
+					BoxPlotDialog.BPStructureIn.SPL.GraphicsInitType = 1
 					
-					FormName19.BPStructureIn.InString = Records(index).FilespecArray(0)
+					BoxPlotDialog.BPStructureIn.InString = Records(index).FilespecArray(0)
 					
 					Try
 						ReportSettings.InputOK = Records(index).InputOK > 0
@@ -511,28 +511,28 @@ Partial Public NotInheritable Class PanelFrm
 						
 						' Open dialog
 						Dim rv As DialogResult
-						rv = FormName19.ShowDialog
+						rv = BoxPlotDialog.ShowDialog
 						
 						' If user clicked OK, Save Cancel setting
-						If Not (FormName19.Cancelled) Then
+						If Not (BoxPlotDialog.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
-							Records(index).FilespecArray(0) = FormName19.BPStructureIn.InString
+							Records(index).FilespecArray(0) = BoxPlotDialog.BPStructureIn.InString
 						End If
 					Catch
 					End Try
-					FormName19.Dispose()
-					FormName19 = Nothing
+					BoxPlotDialog.Dispose()
+					BoxPlotDialog = Nothing
 					
 				Case 47
 					' HistInitType is assigned through the default instance before that instance
-					' is captured in FormName5, so it reaches the same form that is shown.
+					' is captured in HistogramDialog, so it reaches the same form that is shown.
 					HistogramFrm.HistInitType = 1
-					FormName5 = HistogramFrm
-					FormName5.Frm.SPL.PlotSubType = Records(index).PlotSubType
-					FormName5.Frm.SPL.GraphicsInitType = 1
+					HistogramDialog = HistogramFrm
+					HistogramDialog.Frm.SPL.PlotSubType = Records(index).PlotSubType
+					HistogramDialog.Frm.SPL.GraphicsInitType = 1
 					
-					FormName5.Frm.InString = Records(index).FilespecArray(0)
+					HistogramDialog.Frm.InString = Records(index).FilespecArray(0)
 					
 					Try
 						
@@ -619,37 +619,37 @@ Partial Public NotInheritable Class PanelFrm
 					
 				Case 84
 					Cursor.Current = Cursors.WaitCursor
-					Dim FormName24 As ForestPlotFrm = ForestPlotFrm
-					FormName24.FormType = Enums._FormType.ForestPlotFrm
-					FormName24.Frm.SPL.GraphicsInitType = 1
-					FormName24.Frm.InString = Records(index).FilespecArray(0)
+					Dim ForestPlotDialog As ForestPlotFrm = ForestPlotFrm
+					ForestPlotDialog.FormType = Enums._FormType.ForestPlotFrm
+					ForestPlotDialog.Frm.SPL.GraphicsInitType = 1
+					ForestPlotDialog.Frm.InString = Records(index).FilespecArray(0)
 					' The forest plot stores the record's PlotSubType in Plot.PlotSubType, while
 					' the Kaplan-Meier, QC, mosaic and bar chart branches use Plot.PlotType.
-					FormName24.Plot.PlotSubType = Records(index).PlotSubType
+					ForestPlotDialog.Plot.PlotSubType = Records(index).PlotSubType
 					Try
 						ReportSettings.InputOK = Records(index).InputOK > 0
 						If ReportSettings.InputOK Then ReportSettings.CheckListboxVal = Records(Records(index).InputOK).FilespecArray(0)
 						' Open dialog
 						Dim rv As DialogResult
-						rv = FormName24.ShowDialog
+						rv = ForestPlotDialog.ShowDialog
 						' If user clicked OK, Save Cancel setting
-						If Not (FormName24.Cancelled) Then
+						If Not (ForestPlotDialog.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
-							Records(index).FilespecArray(0) = FormName24.Frm.InString
+							Records(index).FilespecArray(0) = ForestPlotDialog.Frm.InString
 						End If
 					Catch
 					End Try
-					FormName24.Dispose()
-					FormName24 = Nothing
+					ForestPlotDialog.Dispose()
+					ForestPlotDialog = Nothing
 					
 				Case 78
 					
 					Cursor.Current = Cursors.WaitCursor
-					FormName21 = ContourPlotFrm
-					FormName21.ContourInput.SPL.GraphicsInitType = 1
-					FormName21.ContourInput.InString = Records(index).FilespecArray(0)
-					FormName21.ContourPlot.PlotSubType = Records(index).PlotSubType
+					ContourDialog = ContourPlotFrm
+					ContourDialog.ContourInput.SPL.GraphicsInitType = 1
+					ContourDialog.ContourInput.InString = Records(index).FilespecArray(0)
+					ContourDialog.ContourPlot.PlotSubType = Records(index).PlotSubType
 					
 					Try
 						ReportSettings.InputOK = Records(index).InputOK > 0
@@ -657,17 +657,17 @@ Partial Public NotInheritable Class PanelFrm
 						
 						' Open dialog
 						Dim rv As DialogResult
-						rv = FormName21.ShowDialog
+						rv = ContourDialog.ShowDialog
 						' If user clicked OK, Save Cancel setting
-						If Not (FormName21.Cancelled) Then
+						If Not (ContourDialog.Cancelled) Then
 							If ReportSettings.InputOK Then CType(Checkbox1(Records(index).InputOK), CheckBox).Checked = ReportSettings.CheckListboxVal
 							' Get the name of the column
-							Records(index).FilespecArray(0) = FormName21.ContourInput.InString
+							Records(index).FilespecArray(0) = ContourDialog.ContourInput.InString
 						End If
 					Catch
 					End Try
-					FormName21.Dispose()
-					FormName21 = Nothing
+					ContourDialog.Dispose()
+					ContourDialog = Nothing
 					
 				Case 79
 					
