@@ -31,7 +31,7 @@ Public NotInheritable Class SpreadStackDataFrm
         'Retrieve the grid form and position this form accordingly.
         myGridHost = AppContext.ChartFormFactory
         myGrdFrm = myGridHost.GetMainForm()
-        Call AppHelpers.PositionForm(CType(3, AppHelpers.FormPosition), myGrdFrm, Me)
+        Call AppHelpers.PositionForm(AppHelpers.FormPosition.NextToGrid, myGrdFrm, Me)
         Call myGridHost.SetFrmState(CType(myGrdFrm, GridForm))
 
         mbolFirstTime = True
@@ -305,8 +305,7 @@ Public NotInheritable Class SpreadStackDataFrm
 
 ' Reached only by GoTo from validation. It shows myErrMsg and makes no changes.
 ErrorHandler:
-        Dim myResult As DialogResult
-        myResult = MessageBox.Show(myErrMsg, "Stack Data Failed", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        MessageBox.Show(myErrMsg, "Stack Data Failed", MessageBoxButtons.OK, MessageBoxIcon.Error)
     End Sub
     ''' <summary>
     ''' Writes the stacked block. n counts output rows across all replicates and is never reset, so
