@@ -15,14 +15,14 @@ Namespace Charting
 			Dim message As String
 			Try
 				ScanOffset = columnIndex
-				DefaultLabel = expression
+				Formula = expression
 				IsReady = quiet
 				status = 0
 				SocketPort = 2000
-				ReDim ItemQueue(SocketPort)
-				ReDim ValueNames(SocketPort)
-				ReDim TagNames(SocketPort)
-				ReDim ColumnNames(SocketPort)
+				ReDim ValueStack(SocketPort)
+				ReDim OperatorStack(SocketPort)
+				ReDim PostfixTokens(SocketPort)
+				ReDim Tokens(SocketPort)
 				ReDim LookupTable(SocketPort)
 				ReDim SectionRecords(SocketPort)
 				RandomSource.Seed(0)
@@ -55,58 +55,58 @@ Namespace Charting
 						FillLevel = ThrottleWindow - ThrottleCount + 1
 					End If
 					WeightIndex = ThrottleWindow
-					FormulaHelpers.ReplaceNamedRanges(DefaultLabel, _errorMessage)
+					FormulaHelpers.ReplaceNamedRanges(Formula, _errorMessage)
 					If Len(_errorMessage) > 0 Then
 						GoTo Failed
 					End If
-					FormulaHelpers.SplitArgumentList(DefaultLabel, ThrottleLimit, KeyNames, FillCount, _errorMessage)
+					FormulaHelpers.SplitArgumentList(Formula, ThrottleLimit, KeyNames, FillCount, _errorMessage)
 					If Len(_errorMessage) > 0 Then
 						GoTo Failed
 					End If
-					DefaultLabel = FormatHelpers.ReplaceText(DefaultLabel, StringTable2.GetText(268984), StringTable2.GetText(37187))
-					DefaultLabel = FormatHelpers.ReplaceText(DefaultLabel, StringTable2.GetText(175684), StringTable2.GetText(36886))
-					DefaultLabel = FormatHelpers.ReplaceText(DefaultLabel, StringTable2.GetText(268981), StringTable2.GetText(37187))
-					DefaultLabel = FormatHelpers.ReplaceText(DefaultLabel, StringTable2.GetText(177008), StringTable2.GetText(36886))
-					' BackupPath keeps the user's casing. All later InStr checks run on the
+					Formula = FormatHelpers.ReplaceText(Formula, StringTable2.GetText(268984), StringTable2.GetText(37187))
+					Formula = FormatHelpers.ReplaceText(Formula, StringTable2.GetText(175684), StringTable2.GetText(36886))
+					Formula = FormatHelpers.ReplaceText(Formula, StringTable2.GetText(268981), StringTable2.GetText(37187))
+					Formula = FormatHelpers.ReplaceText(Formula, StringTable2.GetText(177008), StringTable2.GetText(36886))
+					' FormulaAsTyped keeps the user's casing. All later InStr checks run on the
 					' uppercased copy.
-					BackupPath = Trim(DefaultLabel)
-					DefaultLabel = UCase(Trim(DefaultLabel))
-					FormatHelpers.RemoveChars(DefaultLabel, StringTable2.GetText(50052))
+					FormulaAsTyped = Trim(Formula)
+					Formula = UCase(Trim(Formula))
+					FormatHelpers.RemoveChars(Formula, StringTable2.GetText(50052))
 					' A formula that is empty after cleanup returns with status 0, writes nothing
 					' and shows no message.
-					If DefaultLabel = "" Then
+					If Formula = "" Then
 						Exit Sub
 					End If
-					FormulaHelpers.BuildValidationMessage(3, DefaultLabel, _errorMessage)
+					FormulaHelpers.BuildValidationMessage(3, Formula, _errorMessage)
 					If _errorMessage <> "" Then
 						GoTo Failed
 					End If
 					ClearExtracts()
-					If InStr(DefaultLabel, StringTable2.GetText(520613)) > 0 Or InStr(DefaultLabel, StringTable2.GetText(520618)) > 0 Then
+					If InStr(Formula, StringTable2.GetText(520613)) > 0 Or InStr(Formula, StringTable2.GetText(520618)) > 0 Then
 						_errorMessage = ReportSettings.Messages(528)
 						GoTo Failed
 					End If
 					' These special forms are evaluated by their own routines and end the call, so
 					' none of the checks below apply to them.
-					If InStr(DefaultLabel, StringTable2.GetText(268987)) > 0 Then
+					If InStr(Formula, StringTable2.GetText(268987)) > 0 Then
 						ApplyReplacements()
 						If Len(_errorMessage) > 0 Then
 							GoTo Failed
 						End If
 						Exit Sub
 					End If
-					If InStr(DefaultLabel, StringTable2.GetText(269002)) > 0 Then
+					If InStr(Formula, StringTable2.GetText(269002)) > 0 Then
 						ParseSelection()
 						If Len(_errorMessage) > 0 Then
 							GoTo Failed
 						End If
 						Exit Sub
 					End If
-					FormulaHelpers.BuildValidationMessage(1, DefaultLabel, _errorMessage)
+					FormulaHelpers.BuildValidationMessage(1, Formula, _errorMessage)
 					If _errorMessage <> "" Then
 						GoTo Failed
 					End If
-					FormulaHelpers.BuildValidationMessage(2, DefaultLabel, _errorMessage)
+					FormulaHelpers.BuildValidationMessage(2, Formula, _errorMessage)
 					If _errorMessage <> "" Then
 						GoTo Failed
 					End If
@@ -127,34 +127,34 @@ Namespace Charting
 					' first three branches, a match whose notice was already shown still stops the
 					' ElseIf chain, so later notices are not checked.
 					If showNotices Then
-						If InStr(DefaultLabel, StringTable2.GetText(520623)) > 0 Then
+						If InStr(Formula, StringTable2.GetText(520623)) > 0 Then
 							If Not ReportSettings.NoticeShown1 Then
 								MessageBox.Show(StringTable2.GetText(520642), StringTable2.GetText(520906), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
 								ReportSettings.NoticeShown1 = True
 							End If
-						ElseIf InStr(DefaultLabel, StringTable2.GetText(520949)) > 0 Then
+						ElseIf InStr(Formula, StringTable2.GetText(520949)) > 0 Then
 							If Not ReportSettings.NoticeShown2 Then
 								MessageBox.Show(StringTable2.GetText(520970), StringTable2.GetText(520906), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
 								ReportSettings.NoticeShown2 = True
 							End If
-						ElseIf InStr(DefaultLabel, StringTable2.GetText(521236)) > 0 Then
+						ElseIf InStr(Formula, StringTable2.GetText(521236)) > 0 Then
 							If Not ReportSettings.NoticeShown3 Then
 								MessageBox.Show(StringTable2.GetText(521251), StringTable2.GetText(520906), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
 								ReportSettings.NoticeShown3 = True
 							End If
-						ElseIf InStr(DefaultLabel, StringTable2.GetText(521507)) > 0 AndAlso Not ReportSettings.NoticeShown4 Then
+						ElseIf InStr(Formula, StringTable2.GetText(521507)) > 0 AndAlso Not ReportSettings.NoticeShown4 Then
 							MessageBox.Show(StringTable2.GetText(521524), StringTable2.GetText(520906), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
 							ReportSettings.NoticeShown4 = True
 						End If
 					End If
 					If showExtraNotice Then
-						If InStr(DefaultLabel, StringTable2.GetText(521782)) > 0 AndAlso Not ReportSettings.NoticeShown5 Then
+						If InStr(Formula, StringTable2.GetText(521782)) > 0 AndAlso Not ReportSettings.NoticeShown5 Then
 							MessageBox.Show(StringTable2.GetText(521797), StringTable2.GetText(520906), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
 							ReportSettings.NoticeShown5 = True
 						End If
 					End If
 					' This form always covers every row and ignores firstRow and lastRow.
-					If InStr(DefaultLabel, StringTable2.GetText(521961)) > 0 Then
+					If InStr(Formula, StringTable2.GetText(521961)) > 0 Then
 						ThrottleCount = 1
 						ThrottleWindow = ExportHelpers.GetLastDataRow()
 						FillLevel = ThrottleWindow
@@ -182,7 +182,7 @@ Namespace Charting
 					For _searchIndex = 1 To ReportSettings.VariableCount
 						If ReportSettings.Variables(_searchIndex).Kind = 1 Or ReportSettings.Variables(_searchIndex).Kind = 3 Then
 							OwnerName = StringTable2.GetText(521985) & ReportSettings.Variables(_searchIndex).Name
-							If InStr(DefaultLabel, OwnerName) <> 0 Then
+							If InStr(Formula, OwnerName) <> 0 Then
 								GroupCount = 1
 							End If
 						End If
@@ -206,8 +206,8 @@ Namespace Charting
 					' Snapshot of the postfix tokens. It is copied back before each target, so
 					' every evaluation starts from the same token list.
 					ReDim savedNames(ReserveIndex)
-					For ReserveCount = 1 To ReserveIndex
-						savedNames(ReserveCount) = TagNames(ReserveCount)
+					For TokenIndex = 1 To ReserveIndex
+						savedNames(TokenIndex) = PostfixTokens(TokenIndex)
 					Next
 					If ExportedLimit > 0 Then
 						ReDim ExtraValues(ExportedLimit)
@@ -241,19 +241,19 @@ Namespace Charting
 						' values just computed for earlier ones.
 						Do While AlignmentPadding <= TargetCount
 							StreamFlags = 0
-							For ReserveCount = 1 To StreamLength
+							For TokenIndex = 1 To StreamLength
 								' HeaderSize 0 means one column at HeaderOffset. Otherwise the
 								' range HeaderOffset to HeaderSize is flattened, so 3 to 5 adds
 								' three values.
-								If SectionRecords(ReserveCount).HeaderSize = 0 Then
+								If SectionRecords(TokenIndex).HeaderSize = 0 Then
 									StreamFlags = StreamFlags + 1
 									If TableIndex <= ThrottleWindow Then
-										LookupTable(StreamFlags) = TaggedObjects(SectionRecords(ReserveCount).HeaderOffset)
+										LookupTable(StreamFlags) = TaggedObjects(SectionRecords(TokenIndex).HeaderOffset)
 									Else
 										LookupTable(StreamFlags) = -1.7E+308
 									End If
 								Else
-									For _searchIndex = SectionRecords(ReserveCount).HeaderOffset To SectionRecords(ReserveCount).HeaderSize
+									For _searchIndex = SectionRecords(TokenIndex).HeaderOffset To SectionRecords(TokenIndex).HeaderSize
 										StreamFlags = StreamFlags + 1
 										If TableIndex <= ThrottleWindow Then
 											LookupTable(StreamFlags) = TaggedObjects(_searchIndex)
@@ -263,28 +263,28 @@ Namespace Charting
 									Next
 								End If
 							Next
-							For ReserveCount = 1 To ReserveIndex
-								TagNames(ReserveCount) = savedNames(ReserveCount)
+							For TokenIndex = 1 To ReserveIndex
+								PostfixTokens(TokenIndex) = savedNames(TokenIndex)
 							Next
-							StreamPosition = 1
+							NextValueSlot = 1
 							ByteCount = 0
-							ReserveCount = 1
+							TokenIndex = 1
 							' Postfix evaluation. Variable tokens take LookupTable entries
 							' strictly in order through ByteCount, so the token order must match
 							' the order in which the table was filled.
-							Do While ReserveCount <= ReserveIndex
-								MimeType = TagNames(ReserveCount)
-								EncodingName = FormulaHelpers.ClassifyOperator(MimeType)
-								Select Case EncodingName
+							Do While TokenIndex <= ReserveIndex
+								CurrentToken = PostfixTokens(TokenIndex)
+								TokenKind = FormulaHelpers.ClassifyOperator(CurrentToken)
+								Select Case TokenKind
 									Case StringTable2.GetText(513502)
-										ItemQueue(StreamPosition) = MathHelper.ParseIntegerPart(MimeType)
-										StreamPosition = StreamPosition + 1
+										ValueStack(NextValueSlot) = MathHelper.ParseIntegerPart(CurrentToken)
+										NextValueSlot = NextValueSlot + 1
 									Case StringTable2.GetText(413396)
 										' Characters 2 to 4 of the token give the KeyNames index.
-										ItemQueue(StreamPosition) = KeyNames(CInt(MathHelper.ParseIntegerPart(Mid(MimeType, 2, 3))))
-										StreamPosition = StreamPosition + 1
+										ValueStack(NextValueSlot) = KeyNames(CInt(MathHelper.ParseIntegerPart(Mid(CurrentToken, 2, 3))))
+										NextValueSlot = NextValueSlot + 1
 									Case StringTable2.GetText(413405)
-										ContentType = MimeType
+										ContentType = CurrentToken
 										ChecksumSeed = 0
 										Checksum = InStr(ContentType, StringTable2.GetText(318739))
 										If Checksum > 0 Then
@@ -294,13 +294,13 @@ Namespace Charting
 											End If
 											For _searchIndex = HeaderOffset To HeaderSize
 												ByteCount = ByteCount + 1
-												ItemQueue(StreamPosition) = LookupTable(ByteCount)
-												StreamPosition = StreamPosition + 1
+												ValueStack(NextValueSlot) = LookupTable(ByteCount)
+												NextValueSlot = NextValueSlot + 1
 											Next
 										Else
 											ByteCount = ByteCount + 1
-											ItemQueue(StreamPosition) = LookupTable(ByteCount)
-											StreamPosition = StreamPosition + 1
+											ValueStack(NextValueSlot) = LookupTable(ByteCount)
+											NextValueSlot = NextValueSlot + 1
 										End If
 									Case StringTable2.GetText(498253)
 										EvaluateFunction()
@@ -308,10 +308,10 @@ Namespace Charting
 											GoTo Failed
 										End If
 								End Select
-								ReserveCount = ReserveCount + 1
+								TokenIndex = TokenIndex + 1
 							Loop
 							' The last value pushed is the result of the whole expression.
-							TaggedObjects(SecondaryValues(AlignmentPadding).VarNo) = ItemQueue(StreamPosition - 1)
+							TaggedObjects(SecondaryValues(AlignmentPadding).VarNo) = ValueStack(NextValueSlot - 1)
 							AlignmentPadding = AlignmentPadding + 1
 						Loop
 						' The row is stored only after every target has been computed.

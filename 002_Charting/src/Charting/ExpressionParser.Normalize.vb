@@ -13,32 +13,32 @@ Partial Friend NotInheritable Class ExpressionParser
 		
 		' A prefix form must start the formula. Its last argument becomes ResourceName, and a
 		' value of 1 or less falls back to the default.
-		If InStr(DefaultLabel, StringTable2.GetText(522613)) = 1 Or InStr(DefaultLabel, StringTable2.GetText(522622)) = 1 Or InStr(DefaultLabel, StringTable2.GetText(522631)) = 1 Then
+		If InStr(Formula, StringTable2.GetText(522613)) = 1 Or InStr(Formula, StringTable2.GetText(522622)) = 1 Or InStr(Formula, StringTable2.GetText(522631)) = 1 Then
 			
-			If InStr(DefaultLabel, StringTable2.GetText(522613)) > 0 Then
-				MimeType = StringTable2.GetText(313120)
-			ElseIf InStr(DefaultLabel, StringTable2.GetText(522631)) Then 
-				MimeType = StringTable2.GetText(313136)
+			If InStr(Formula, StringTable2.GetText(522613)) > 0 Then
+				CurrentToken = StringTable2.GetText(313120)
+			ElseIf InStr(Formula, StringTable2.GetText(522631)) Then 
+				CurrentToken = StringTable2.GetText(313136)
 			Else 
-				MimeType = StringTable2.GetText(313152)
+				CurrentToken = StringTable2.GetText(313152)
 			End If 
 			ResourceName = StringTable2.GetText(28068)
-			_searchIndex = InStr(DefaultLabel, MimeType)
-			ItemCount = InStr(_searchIndex, DefaultLabel, StringTable2.GetText(37187))
+			_searchIndex = InStr(Formula, CurrentToken)
+			ItemCount = InStr(_searchIndex, Formula, StringTable2.GetText(37187))
 			' this is added for invalid position
-			If Right(DefaultLabel, 1) <> StringTable2.GetText(36886) Then
-				_errorMessage = StringTable2.GetText(401048) & MimeType & StringTable2.GetText(522640)
+			If Right(Formula, 1) <> StringTable2.GetText(36886) Then
+				_errorMessage = StringTable2.GetText(401048) & CurrentToken & StringTable2.GetText(522640)
 				Return
 			End If
-            OwnerName = Right(DefaultLabel, DefaultLabel.Length - ItemCount)
+            OwnerName = Right(Formula, Formula.Length - ItemCount)
             OwnerName = Left(OwnerName, OwnerName.Length - 1) 'eliminates closed parenthesis
             ' Exactly two parts are required. The parts array is read from index 1.
             partCount = LineParser.GetColumnCount(OwnerName, ValueModule.DefaultCode, parts)
 			If partCount = 2 Then
-				DefaultLabel = MimeType & StringTable2.GetText(37187) & parts(1) & StringTable2.GetText(36886)
+				Formula = CurrentToken & StringTable2.GetText(37187) & parts(1) & StringTable2.GetText(36886)
 				ResourceName = parts(2)
 			Else
-				_errorMessage = StringTable2.GetText(522767) & MimeType & StringTable2.GetText(522812)
+				_errorMessage = StringTable2.GetText(522767) & CurrentToken & StringTable2.GetText(522812)
 				Return
 			End If
 			If MathHelper.ParseIntegerPart(ResourceName) <= 1.0# Then ResourceName = StringTable2.GetText(28068)
@@ -49,140 +49,140 @@ Partial Friend NotInheritable Class ExpressionParser
         For _searchIndex = 1 To ReportSettings.FunctionCount
             If ReportSettings.Functions(_searchIndex).Name <> StringTable2.GetText(312981) Then
                 OwnerName = ReportSettings.Functions(_searchIndex).Name & StringTable2.GetText(37187)
-                If InStr(DefaultLabel, OwnerName) > 0 Then
+                If InStr(Formula, OwnerName) > 0 Then
                     ' FillCount is only ever set here, never cleared.
                     If ReportSettings.Functions(_searchIndex).ArgumentCount >= 2 Then FillCount = 1
                     Tag = StringTable2.GetText(521985) & LCase(OwnerName)
-                    DefaultLabel = FormatHelpers.ReplaceText(DefaultLabel, OwnerName, Tag)
+                    Formula = FormatHelpers.ReplaceText(Formula, OwnerName, Tag)
 				End If
 			End If 
 		Next _searchIndex
 		
 		' The comparison is > 1 here but = 1 in the block above, so this branch handles a token
 		' that follows other text and has a preceding character to check.
-		If InStr(DefaultLabel, StringTable2.GetText(522865)) > 1 Or InStr(DefaultLabel, StringTable2.GetText(522874)) > 1 Or InStr(DefaultLabel, StringTable2.GetText(522883)) > 1 Then 'Conv
-			If InStr(DefaultLabel, StringTable2.GetText(522865)) > 0 Then 
+		If InStr(Formula, StringTable2.GetText(522865)) > 1 Or InStr(Formula, StringTable2.GetText(522874)) > 1 Or InStr(Formula, StringTable2.GetText(522883)) > 1 Then 'Conv
+			If InStr(Formula, StringTable2.GetText(522865)) > 0 Then 
 				token = StringTable2.GetText(522865)
-				MimeType = StringTable2.GetText(313120)
-			ElseIf InStr(DefaultLabel, StringTable2.GetText(522883)) Then 
+				CurrentToken = StringTable2.GetText(313120)
+			ElseIf InStr(Formula, StringTable2.GetText(522883)) Then 
 				token = StringTable2.GetText(522883)
-				MimeType = StringTable2.GetText(313136)
+				CurrentToken = StringTable2.GetText(313136)
 			Else 
 				token = StringTable2.GetText(522874)
-				MimeType = StringTable2.GetText(313152)
+				CurrentToken = StringTable2.GetText(313152)
 			End If 
-			tokenPos = InStr(DefaultLabel, token)
+			tokenPos = InStr(Formula, token)
 			' The preceding character is taken before the replacement, because the replacement
 			' shifts positions.
-			prevChar = Mid(DefaultLabel, tokenPos - 1, 1)
+			prevChar = Mid(Formula, tokenPos - 1, 1)
 			Comment = StringTable2.GetText(522892) & ValueModule.DefaultCode & StringTable2.GetText(522897) & ReportSettings.Separator
-			DefaultLabel = FormatHelpers.ReplaceText(DefaultLabel, token, MimeType)
-			' DefaultLabel is already rewritten when this error returns.
+			Formula = FormatHelpers.ReplaceText(Formula, token, CurrentToken)
+			' Formula is already rewritten when this error returns.
 			If InStr(Comment, prevChar) Then
-				_errorMessage = StringTable2.GetText(401048) & MimeType & StringTable2.GetText(522640)
+				_errorMessage = StringTable2.GetText(401048) & CurrentToken & StringTable2.GetText(522640)
 				Return
 			End If 
 		End If 
 		
 		' Function names were lower-cased when they were tagged. Upper-casing here and
 		' lower-casing after each marker below leaves only unknown names as capitals.
-		DefaultLabel = UCase(DefaultLabel)
+		Formula = UCase(Formula)
 		
 		' angle sexagesimal conversion
-		While InStr(DefaultLabel, StringTable2.GetText(522938))
-			MinorVersion = InStr(DefaultLabel, StringTable2.GetText(522938))
-			ItemIndex = Len(DefaultLabel)
-			MajorVersion = 0
+		While InStr(Formula, StringTable2.GetText(522938))
+			MinorVersion = InStr(Formula, StringTable2.GetText(522938))
+			ItemIndex = Len(Formula)
+			ParenDepth = 0
 			License = ""
 			For _searchIndex = MinorVersion To ItemIndex
-				License = License & Mid(DefaultLabel, _searchIndex, 1)
-				If Mid(DefaultLabel, _searchIndex, 1) = StringTable2.GetText(37187) Then
-					MajorVersion = MajorVersion + 1
-				ElseIf Mid(DefaultLabel, _searchIndex, 1) = StringTable2.GetText(36886) Then
-					MajorVersion = MajorVersion - 1
-					If MajorVersion = 0 Then
+				License = License & Mid(Formula, _searchIndex, 1)
+				If Mid(Formula, _searchIndex, 1) = StringTable2.GetText(37187) Then
+					ParenDepth = ParenDepth + 1
+				ElseIf Mid(Formula, _searchIndex, 1) = StringTable2.GetText(36886) Then
+					ParenDepth = ParenDepth - 1
+					If ParenDepth = 0 Then
 						_searchIndex = ItemIndex
 						Author = FormatHelpers.ReplaceText(License, StringTable2.GetText(522938), StringTable2.GetText(522947))
 					End If 
 				End If 
 			Next _searchIndex
 			Author = StringTable2.GetText(37187) & Author & StringTable2.GetText(36886)
-            DefaultLabel = FormatHelpers.ReplaceText(DefaultLabel, License, Author)
+            Formula = FormatHelpers.ReplaceText(Formula, License, Author)
 		End While 
 		
 		' The temporary 522947 markers are turned back into 522938 only after the loop, so the
 		' While never sees them again.
-		If InStr(DefaultLabel, StringTable2.GetText(522947)) > 0 Then DefaultLabel = FormatHelpers.ReplaceText(DefaultLabel, StringTable2.GetText(522947), StringTable2.GetText(522938)) 'these data are like 2°35°35°°
+		If InStr(Formula, StringTable2.GetText(522947)) > 0 Then Formula = FormatHelpers.ReplaceText(Formula, StringTable2.GetText(522947), StringTable2.GetText(522938)) 'these data are like 2°35°35°°
 		' To avoid double remove °°
-		If InStr(DefaultLabel, StringTable2.GetText(522956)) > 0 Then ' look for two °
-            _searchIndex = InStr(DefaultLabel, StringTable2.GetText(522956))
+		If InStr(Formula, StringTable2.GetText(522956)) > 0 Then ' look for two °
+            _searchIndex = InStr(Formula, StringTable2.GetText(522956))
 			' A second 522956 gives message 530. A single one resets Weights.
-			If InStr(_searchIndex + 1, DefaultLabel, StringTable2.GetText(522956)) Then _errorMessage = ReportSettings.Messages(530) : Return
+			If InStr(_searchIndex + 1, Formula, StringTable2.GetText(522956)) Then _errorMessage = ReportSettings.Messages(530) : Return
 			ReDim Weights(SocketTimeout)
 		End If 
-        DefaultLabel = FormatHelpers.ReplaceText(DefaultLabel, StringTable2.GetText(522965), StringTable2.GetText(521985))
-		ItemIndex = Len(DefaultLabel)
-        Revision = 1
+        Formula = FormatHelpers.ReplaceText(Formula, StringTable2.GetText(522965), StringTable2.GetText(521985))
+		ItemIndex = Len(Formula)
+        FormulaPos = 1
         Do 'Find ( that are not inside functions
-            ' Lower-cases the run of A-Z (65-90, +32) after each 521985 marker. Revision + 1 moves
+            ' Lower-cases the run of A-Z (65-90, +32) after each 521985 marker. FormulaPos + 1 moves
             ' the search past this marker.
-            Revision = InStr(Revision, DefaultLabel, StringTable2.GetText(521985))
-			If Revision > 0 Then
-                For _searchIndex = Revision + 1 To ItemIndex
-                    ItemCount = Asc(Mid(DefaultLabel, _searchIndex, 1))
+            FormulaPos = InStr(FormulaPos, Formula, StringTable2.GetText(521985))
+			If FormulaPos > 0 Then
+                For _searchIndex = FormulaPos + 1 To ItemIndex
+                    ItemCount = Asc(Mid(Formula, _searchIndex, 1))
                     If 65 <= ItemCount And ItemCount <= 90 Then
-                        Mid(DefaultLabel, _searchIndex, 1) = Chr(ItemCount + 32)
+                        Mid(Formula, _searchIndex, 1) = Chr(ItemCount + 32)
                     Else
                         Exit For
                     End If
                 Next _searchIndex
-                Revision = Revision + 1
+                FormulaPos = FormulaPos + 1
             End If
-        Loop Until Revision = 0 Or Revision >= ItemIndex
+        Loop Until FormulaPos = 0 Or FormulaPos >= ItemIndex
 		Comment = StringTable2.GetText(522892) & ValueModule.DefaultCode & StringTable2.GetText(522970)
 		Description = StringTable2.GetText(171998) & ReportSettings.Separator & StringTable2.GetText(518331)
-		ItemIndex = Len(DefaultLabel)
+		ItemIndex = Len(Formula)
 		ExpiryDays = 0
 		If ItemIndex > 2 Then 'Get positions of sqr,log,exp etc:  
-			Revision = 1
+			FormulaPos = 1
 			Do 
-				ReportFooter = Mid(DefaultLabel, Revision, 1)
-				ReportTitle = Mid(DefaultLabel, Revision + 1, 1)
+				TokenText = Mid(Formula, FormulaPos, 1)
+				NextChar = Mid(Formula, FormulaPos + 1, 1)
 				CounterValue = 0
 				' CounterValue 1 means the formula opens with a function character, and 2 means a
 				' Comment character followed by one. A second 171998 ends the scan.
-				If Revision = 1 And InStr(Description, ReportFooter) > 0 Then CounterValue = 1
-				If InStr(Comment, ReportFooter) > 0 And InStr(Description, ReportTitle) > 0 Then CounterValue = 2
+				If FormulaPos = 1 And InStr(Description, TokenText) > 0 Then CounterValue = 1
+				If InStr(Comment, TokenText) > 0 And InStr(Description, NextChar) > 0 Then CounterValue = 2
 				If CounterValue > 0 Then ' function found
-					For _searchIndex = Revision + 1 To ItemIndex
-						ReportFooter = Mid(DefaultLabel, _searchIndex, 1)
-						If InStr(Description, ReportFooter) > 0 Then
-							If ReportFooter = StringTable2.GetText(171998) Then
+					For _searchIndex = FormulaPos + 1 To ItemIndex
+						TokenText = Mid(Formula, _searchIndex, 1)
+						If InStr(Description, TokenText) > 0 Then
+							If TokenText = StringTable2.GetText(171998) Then
 								If ExpiryDays = 0 Then
 									ExpiryDays = 1
-									Revision = Revision + 1
+									FormulaPos = FormulaPos + 1
 								Else 
 									ExpiryDays = 0
 									Exit For 
 								End If 
 							Else 
-								Revision = Revision + 1
+								FormulaPos = FormulaPos + 1
 							End If 
-                        ElseIf ReportFooter = StringTable2.GetText(276859) Then
+                        ElseIf TokenText = StringTable2.GetText(276859) Then
                             ' The 276859 characters after a function are held as 313064 until the
                             ' variable names have been replaced. They are restored right after
                             ' that.
-                            Mid(DefaultLabel, _searchIndex, 1) = StringTable2.GetText(313064)
-                            Revision = Revision + 1
+                            Mid(Formula, _searchIndex, 1) = StringTable2.GetText(313064)
+                            FormulaPos = FormulaPos + 1
                         Else
-                            Revision = Revision + 1
+                            FormulaPos = FormulaPos + 1
                             Exit For
                         End If
 					Next _searchIndex
 				Else 
-					Revision = Revision + 1
+					FormulaPos = FormulaPos + 1
 				End If 
-			Loop Until Revision >= ItemIndex
+			Loop Until FormulaPos >= ItemIndex
 		End If 
 		ExportedLimit = 0
 		InfoCount = 1
@@ -191,7 +191,7 @@ Partial Friend NotInheritable Class ExpressionParser
 		WarningCount = 0
         For _searchIndex = 1 To SocketTimeout
             ErrorCode = ReportSettings.VariableOrder(_searchIndex)
-            If InStr(DefaultLabel, ReportSettings.VariableNames(ErrorCode)) > 0 Then 'Variable used is ErrorCode
+            If InStr(Formula, ReportSettings.VariableNames(ErrorCode)) > 0 Then 'Variable used is ErrorCode
 
                 ExportedLimit = ExportedLimit + 1
                 ' SortedOffsets grows in steps of 10 and is 1-based, with ExportedLimit as its
@@ -207,12 +207,12 @@ Partial Friend NotInheritable Class ExpressionParser
                 ErrorMessage = StringTable2.GetText(498776) & Format(ErrorCode, "")
                 ' Names are replaced in VariableOrder sequence. A name containing another name
                 ' must come earlier, or the shorter replacement would split it.
-                DefaultLabel = Replace(DefaultLabel, ReportSettings.VariableNames(ErrorCode), ErrorMessage)
+                Formula = Replace(Formula, ReportSettings.VariableNames(ErrorCode), ErrorMessage)
 			End If 
 		Next _searchIndex
 		' With the range marker, every variable between the lowest and highest used one counts as
 		' used. Example: used 7 and 3 give ExportedLimit 5 and offsets 3,4,5,6,7.
-		If InStr(DefaultLabel, StringTable2.GetText(522991)) > 0 Then
+		If InStr(Formula, StringTable2.GetText(522991)) > 0 Then
 			RecordLimit = SortedOffsets(1)
 			RecordIndex = RecordLimit
 			WarningCount = 0
@@ -228,68 +228,68 @@ Partial Friend NotInheritable Class ExpressionParser
                 If WarningCount < OrderIndices(SortedOffsets(_searchIndex)) Then WarningCount = OrderIndices(SortedOffsets(_searchIndex))
             Next _searchIndex
 		End If 
-        DefaultLabel = FormatHelpers.ReplaceText(DefaultLabel, StringTable2.GetText(313064), StringTable2.GetText(276859))
-        DefaultLabel = FormatHelpers.ReplaceText(DefaultLabel, StringTable2.GetText(522996), StringTable2.GetText(523011))
+        Formula = FormatHelpers.ReplaceText(Formula, StringTable2.GetText(313064), StringTable2.GetText(276859))
+        Formula = FormatHelpers.ReplaceText(Formula, StringTable2.GetText(522996), StringTable2.GetText(523011))
         ' Any capital left is an unresolved name. E is skipped because it appears in numbers.
         For _searchIndex = 65 To 90  '  ' 65=A'ASCII; 90=Z'ASCII
             If _searchIndex <> 69 Then ' Letter 'E' are not checked because is used in number
-                If InStr(DefaultLabel, Chr(_searchIndex)) > 0 Then
-                    _errorMessage = ConditionChecker.ConvertStatement(DefaultLabel, "", ExportedLimit, SortedOffsets)
+                If InStr(Formula, Chr(_searchIndex)) > 0 Then
+                    _errorMessage = ConditionChecker.ConvertStatement(Formula, "", ExportedLimit, SortedOffsets)
                     Return
                 End If
             End If
         Next
-        If InStr(DefaultLabel, StringTable2.GetText(523016)) > 0 Then
-            _errorMessage = ConditionChecker.ConvertStatement(DefaultLabel, "", ExportedLimit, SortedOffsets)
+        If InStr(Formula, StringTable2.GetText(523016)) > 0 Then
+            _errorMessage = ConditionChecker.ConvertStatement(Formula, "", ExportedLimit, SortedOffsets)
             Return
         End If
-        DefaultLabel = UCase(DefaultLabel)
+        Formula = UCase(Formula)
 
-        ItemIndex = Len(DefaultLabel)
-		ReserveCount = 0
-        Revision = 1
+        ItemIndex = Len(Formula)
+		TokenIndex = 0
+        FormulaPos = 1
 
         Dim operandChars As String
         Dim operatorChars As String
         operandChars = ReportSettings.Separator & StringTable2.GetText(523021)
 		operatorChars = ValueModule.DefaultCode & StringTable2.GetText(522970)
-		Do While Revision <= ItemIndex And _errorMessage = ""
-            ReportFooter = Mid(DefaultLabel, Revision, 1)
-            If ReportFooter = StringTable2.GetText(521985) Then
+		Do While FormulaPos <= ItemIndex And _errorMessage = ""
+            TokenText = Mid(Formula, FormulaPos, 1)
+            If TokenText = StringTable2.GetText(521985) Then
                 hasFunction = True
                 ReadFunctionCall()
                 If Len(_errorMessage) > 0 Then Exit Sub
-            ElseIf ReportFooter = StringTable2.GetText(498776) Then
-                ReportTitle = Mid(DefaultLabel, Revision + 1, 1)
-                If ReportTitle = StringTable2.GetText(318739) Then RecordCount = 1 Else RecordCount = 0
+            ElseIf TokenText = StringTable2.GetText(498776) Then
+                NextChar = Mid(Formula, FormulaPos + 1, 1)
+                If NextChar = StringTable2.GetText(318739) Then RecordCount = 1 Else RecordCount = 0
                 DisplaySubtitle = ""
                 DisplayTitle = ""
                 ' The chars after the 498776 marker build the first index. After one 318739 they
                 ' build the second. A second 318739 gives message 491.
-                Do While InStr(StringTable2.GetText(523046), ReportTitle) > 0 And Revision <= ItemIndex
-                    Revision = Revision + 1
-                    ReportFooter = ReportFooter & ReportTitle
-                    If InStr(StringTable2.GetText(522991), ReportTitle) = 0 Then
+                Do While InStr(StringTable2.GetText(523046), NextChar) > 0 And FormulaPos <= ItemIndex
+                    FormulaPos = FormulaPos + 1
+                    TokenText = TokenText & NextChar
+                    If InStr(StringTable2.GetText(522991), NextChar) = 0 Then
                         If RecordCount = 0 Then
-                            DisplaySubtitle = DisplaySubtitle & ReportTitle
+                            DisplaySubtitle = DisplaySubtitle & NextChar
                         Else
-                            DisplayTitle = DisplayTitle & ReportTitle
+                            DisplayTitle = DisplayTitle & NextChar
                         End If
                     End If
-                    ReportTitle = Mid(DefaultLabel, Revision + 1, 1)
-                    If ReportTitle = StringTable2.GetText(318739) Then
+                    NextChar = Mid(Formula, FormulaPos + 1, 1)
+                    If NextChar = StringTable2.GetText(318739) Then
                         RecordCount = RecordCount + 1
                         If RecordCount > 1 Then _errorMessage = ReportSettings.Messages(491) : Exit Sub
                     End If
                 Loop
                 StreamLength = StreamLength + 1
-                Revision = Revision + 1
-                ReserveCount = ReserveCount + 1
-                ColumnNames(ReserveCount) = ReportFooter
+                FormulaPos = FormulaPos + 1
+                TokenIndex = TokenIndex + 1
+                Tokens(TokenIndex) = TokenText
                 Longitude = Int(MathHelper.ParseIntegerPart(DisplaySubtitle))
                 ' The first index must be between 1 and SocketTimeout.
                 If Longitude <= 0.0# Or Longitude > SocketTimeout Then
-                    _errorMessage = ConditionChecker.ConvertStatement(DefaultLabel, ReportFooter, ExportedLimit, SortedOffsets)
+                    _errorMessage = ConditionChecker.ConvertStatement(Formula, TokenText, ExportedLimit, SortedOffsets)
                     Exit Sub
                 End If
                 Latitude = Int(MathHelper.ParseIntegerPart(DisplayTitle))
@@ -298,7 +298,7 @@ Partial Friend NotInheritable Class ExpressionParser
                 ' HeaderSize 5.
                 If Latitude <> 0.0# Then
                     If Latitude <= 0.0# Or Latitude > SocketTimeout Then
-                        _errorMessage = ConditionChecker.ConvertStatement(DefaultLabel, ReportFooter, ExportedLimit, SortedOffsets)
+                        _errorMessage = ConditionChecker.ConvertStatement(Formula, TokenText, ExportedLimit, SortedOffsets)
                         Exit Sub
                     End If
                     If Latitude > 0.0# Then
@@ -309,20 +309,20 @@ Partial Friend NotInheritable Class ExpressionParser
                 End If
                 SectionRecords(StreamLength).HeaderOffset = CInt(Longitude)
                 SectionRecords(StreamLength).HeaderSize = CInt(Latitude)
-            ElseIf StringTable2.GetText(175864) = ReportFooter Then
+            ElseIf StringTable2.GetText(175864) = TokenText Then
                 ReadQuotedText()
-            ElseIf InStr(operandChars, ReportFooter) > 0 Then
+            ElseIf InStr(operandChars, TokenText) > 0 Then
                 ReadOperand()
-            ElseIf InStr(operatorChars, ReportFooter) > 0 Then
+            ElseIf InStr(operatorChars, TokenText) > 0 Then
                 hasFunction = True
                 ReadOperator()
                 If Len(_errorMessage) > 0 Then Exit Sub 'error
             Else
-                _errorMessage = ConditionChecker.ConvertStatement(DefaultLabel, ReportFooter, ExportedLimit, SortedOffsets)
+                _errorMessage = ConditionChecker.ConvertStatement(Formula, TokenText, ExportedLimit, SortedOffsets)
                 Exit Sub
             End If
 		Loop 
-		FileIndex = ReserveCount
+		TokenCount = TokenIndex
 		' Several variables with no function or operator between them are rejected.
 		If hasFunction = False And ExportedLimit > 1 Then _errorMessage = StringTable2.GetText(523071) : Exit Sub
     End Sub

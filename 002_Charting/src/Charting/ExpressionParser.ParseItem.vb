@@ -289,9 +289,9 @@ Namespace Charting
             ' Replaces each marker plus formatted index with the literal form of KeyNames(i), in
             ' ascending order of i, before the expression is evaluated.
             For i = 1 To ThrottleLimit
-                DefaultLabel = Replace(DefaultLabel, StringTable2.GetText(175864) & Format(i, StringTable2.GetText(505297)), FormatHelpers.FormatLiteral(KeyNames(i), False))
+                Formula = Replace(Formula, StringTable2.GetText(175864) & Format(i, StringTable2.GetText(505297)), FormatHelpers.FormatLiteral(KeyNames(i), False))
             Next i
-            ExtractValues(ScanOffset, DefaultLabel, _errorMessage)
+            ExtractValues(ScanOffset, Formula, _errorMessage)
             If Len(_errorMessage) > 0 Then
                 Exit Sub
             End If

@@ -6,19 +6,19 @@ Namespace Charting
             ProfileName = ""
             Call ClearExtracts()
 
-            ' Drops the first seven characters and then the final one, so BackupPath must hold at
+            ' Drops the first seven characters and then the final one, so FormulaAsTyped must hold at
             ' least eight characters. A shorter value gives Right or Left a negative length, which
             ' raises an error.
-            BackupPath = Right(BackupPath, Len(BackupPath) - 7)
-            BackupPath = Trim(Left(BackupPath, Len(BackupPath) - 1))
-            BorderWidth = InStr(BackupPath, ValueModule.Separator)
+            FormulaAsTyped = Right(FormulaAsTyped, Len(FormulaAsTyped) - 7)
+            FormulaAsTyped = Trim(Left(FormulaAsTyped, Len(FormulaAsTyped) - 1))
+            BorderWidth = InStr(FormulaAsTyped, ValueModule.Separator)
             ' A result of 0 means there is no separator, and 1 means nothing comes before it.
             ' Either way no source name exists.
             If BorderWidth < 2 Then
                 _errorMessage = ReportSettings.Messages(508)
                 Exit Sub
             Else
-                ConfigPath = Trim(UCase(Left(BackupPath, BorderWidth - 1)))
+                ConfigPath = Trim(UCase(Left(FormulaAsTyped, BorderWidth - 1)))
                 Call FormatHelpers.AssignStringCode(ConfigPath, StringTable2.GetText(50052))
                 ReDim ValueBuffer(1)
                 Call FormulaHelpers.ParseFormulaTokens(ConfigPath, SliceIndex, ValueBuffer, SocketTimeout, _errorMessage)
@@ -30,7 +30,7 @@ Namespace Charting
                 End If
                 ValueBuffer(1).InternalType = BRAVATRO.Enums._InternalType.Text
                 'Last non blank character
-                CellPadding = Len(BackupPath)
+                CellPadding = Len(FormulaAsTyped)
                 ' The separator is the last character, so no conditions follow it.
                 If CellPadding = BorderWidth Then
                     _errorMessage = ReportSettings.Messages(510)
@@ -38,16 +38,16 @@ Namespace Charting
                 End If
 
                 'Remove function name: leaving only the parameters
-                BackupPath = Trim(Right(BackupPath, CellPadding - BorderWidth))
+                FormulaAsTyped = Trim(Right(FormulaAsTyped, CellPadding - BorderWidth))
                 ' Wraps the list only when both ends lack the delimiters. If just one end is
                 ' present, the list is left as it is and the count check below rejects it.
-                If Not Left(BackupPath, 1) = StringTable2.GetText(37187) And Not Right(BackupPath, 1) = StringTable2.GetText(36886) Then
-                    BackupPath = StringTable2.GetText(37187) + BackupPath + StringTable2.GetText(36886)
+                If Not Left(FormulaAsTyped, 1) = StringTable2.GetText(37187) And Not Right(FormulaAsTyped, 1) = StringTable2.GetText(36886) Then
+                    FormulaAsTyped = StringTable2.GetText(37187) + FormulaAsTyped + StringTable2.GetText(36886)
                 End If
-                BackupPath = Replace(BackupPath, ValueModule.DefaultCode, StringTable2.GetText(523327))
-                Call FormatHelpers.find_char_pos(BackupPath, StringTable2.GetText(180058), TableIndex)
-                Call FormatHelpers.find_char_pos(BackupPath, StringTable2.GetText(37187), CellSpacing)
-                Call FormatHelpers.find_char_pos(BackupPath, StringTable2.GetText(36886), ItemCount)
+                FormulaAsTyped = Replace(FormulaAsTyped, ValueModule.DefaultCode, StringTable2.GetText(523327))
+                Call FormatHelpers.find_char_pos(FormulaAsTyped, StringTable2.GetText(180058), TableIndex)
+                Call FormatHelpers.find_char_pos(FormulaAsTyped, StringTable2.GetText(37187), CellSpacing)
+                Call FormatHelpers.find_char_pos(FormulaAsTyped, StringTable2.GetText(36886), ItemCount)
                 ' The counts of the three markers must agree, and that shared count becomes the
                 ' number of conditions.
                 If CellSpacing <> ItemCount Then
@@ -66,17 +66,17 @@ Namespace Charting
                             Call FormulaHelpers.InitConditions(CellSpacing, PrimaryRecords)
                             RowCount = 0
                             For ColumnCount = 1 To CellSpacing
-                                HeaderHeight = InStr(BackupPath, StringTable2.GetText(36886))
+                                HeaderHeight = InStr(FormulaAsTyped, StringTable2.GetText(36886))
                                 ' Each condition runs up to the first closing text. At least two
                                 ' characters must come before that, so an empty condition is
                                 ' rejected.
                                 If HeaderHeight > 2 Then
-                                    FooterText = Left(BackupPath, HeaderHeight)
+                                    FooterText = Left(FormulaAsTyped, HeaderHeight)
                                     Call ParseItem()
                                     If Len(_errorMessage) > 0 Then Exit Sub
-                                    If ColumnCount < CellSpacing Then BackupPath = Trim(Right(BackupPath, Len(BackupPath) - HeaderHeight))
+                                    If ColumnCount < CellSpacing Then FormulaAsTyped = Trim(Right(FormulaAsTyped, Len(FormulaAsTyped) - HeaderHeight))
                                 Else
-                                    _errorMessage = ReportSettings.Messages(514) + StringTable2.GetText(50052) + BackupPath
+                                    _errorMessage = ReportSettings.Messages(514) + StringTable2.GetText(50052) + FormulaAsTyped
                                     Exit Sub
                                 End If
                             Next ColumnCount

@@ -5,27 +5,27 @@ Partial Friend NotInheritable Class ExpressionParser
 
         ProfileName = "" : ClearExtracts() 'EXTRACTS -------------
 
-        FormatHelpers.NormalizeLine(DefaultLabel, StringTable2.GetText(50052))
+        FormatHelpers.NormalizeLine(Formula, StringTable2.GetText(50052))
 
         'CHECK PROTOTYPE: Means for VAR vvvvv* PER(nnnn) INTO varlist$
         If GroupIndex = 1 Then
             ' GroupIndex 1 expects a 7-character prefix and any other value an 8-character one;
             ' the offsets below depend on these lengths.
-            If Left(DefaultLabel, 7) <> StringTable2.GetText(521236) Then
+            If Left(Formula, 7) <> StringTable2.GetText(521236) Then
                 _errorMessage = ReportSettings.Messages(535) : Exit Sub
             End If
         Else
-            If Left(DefaultLabel, 8) <> StringTable2.GetText(521507) Then
+            If Left(Formula, 8) <> StringTable2.GetText(521507) Then
                 _errorMessage = ReportSettings.Messages(536) : Exit Sub
             End If
         End If
-        Generation = Len(DefaultLabel)
+        Generation = Len(Formula)
         If GroupIndex = 1 Then
             ' Takes the text after the prefix and leaves off the final character, e.g. length 20
             ' gives characters 8 to 19.
-            ConfigPath = Mid(DefaultLabel, 8, Generation - 8)
+            ConfigPath = Mid(Formula, 8, Generation - 8)
         Else
-            ConfigPath = Mid(DefaultLabel, 9, Generation - 9)
+            ConfigPath = Mid(Formula, 9, Generation - 9)
         End If
         ' At least three characters are needed: a mode digit, one separator and a name.
         If Len(ConfigPath) < 3 Then
@@ -122,47 +122,47 @@ Partial Friend NotInheritable Class ExpressionParser
 
         ProfileName = "" : ClearExtracts() 'EXTRACTS --------
 
-        FormatHelpers.NormalizeLine(DefaultLabel, StringTable2.GetText(50052))
+        FormatHelpers.NormalizeLine(Formula, StringTable2.GetText(50052))
 
         'CHECK PROTOTYPE: Means for VAR* vvvvv* PER(nnnn) INTO (New*)var
         If GroupIndex = 1 Then
-            If Left(DefaultLabel, 9) <> StringTable2.GetText(520623) Then
+            If Left(Formula, 9) <> StringTable2.GetText(520623) Then
                 _errorMessage = ReportSettings.Messages(539) : Exit Sub
             End If
         Else
-            If Left(DefaultLabel, 10) <> StringTable2.GetText(520949) Then
+            If Left(Formula, 10) <> StringTable2.GetText(520949) Then
                 _errorMessage = ReportSettings.Messages(540) : Exit Sub
             End If
         End If
-        Generation = Len(DefaultLabel)
+        Generation = Len(Formula)
         If GroupIndex = 1 Then
-            ConfigPath = Mid(DefaultLabel, 10, Generation - 10)
+            ConfigPath = Mid(Formula, 10, Generation - 10)
         Else
-            ConfigPath = Mid(DefaultLabel, 11, Generation - 11)
+            ConfigPath = Mid(Formula, 11, Generation - 11)
         End If
 
         ' The separator must follow at least one character and must not be the last character.
         LineCount = InStr(ConfigPath, ValueModule.DefaultCode)
         If LineCount <= 1 Or _
-           LineCount = Len(ConfigPath) Then _errorMessage = ReportSettings.Messages(541) & StringTable2.GetText(50052) & DefaultLabel : Exit Sub
+           LineCount = Len(ConfigPath) Then _errorMessage = ReportSettings.Messages(541) & StringTable2.GetText(50052) & Formula : Exit Sub
 
         Elasticity = Int(MathHelper.ParseIntegerPart(Left(ConfigPath, LineCount - 1)))
         If Elasticity >= 1 And Elasticity <= 1000 Then
             ChunkCount = CInt(Elasticity)
         Else
-            _errorMessage = ReportSettings.Messages(542) & StringTable2.GetText(50052) & DefaultLabel : Exit Sub
+            _errorMessage = ReportSettings.Messages(542) & StringTable2.GetText(50052) & Formula : Exit Sub
         End If
         ConfigPath = Right(ConfigPath, Len(ConfigPath) - LineCount)
 
         LineCount = InStr(ConfigPath, ValueModule.DefaultCode)
         If LineCount <= 1 Or _
-           LineCount = Len(ConfigPath) Then _errorMessage = ReportSettings.Messages(498) & StringTable2.GetText(50052) & DefaultLabel : Exit Sub
+           LineCount = Len(ConfigPath) Then _errorMessage = ReportSettings.Messages(498) & StringTable2.GetText(50052) & Formula : Exit Sub
 
         Elasticity = Int(MathHelper.ParseIntegerPart(Left(ConfigPath, LineCount - 1)))
         If Elasticity >= 1 And Elasticity <= 1000 Then
             ChunkSize = CInt(Elasticity)
         Else
-            _errorMessage = ReportSettings.Messages(499) & StringTable2.GetText(50052) & DefaultLabel : Exit Sub
+            _errorMessage = ReportSettings.Messages(499) & StringTable2.GetText(50052) & Formula : Exit Sub
         End If
         ConfigPath = Right(ConfigPath, Len(ConfigPath) - LineCount)
 

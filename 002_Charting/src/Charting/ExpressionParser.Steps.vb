@@ -16,9 +16,9 @@ Partial Friend NotInheritable Class ExpressionParser
     ''' SplitArgumentList keeps the text in KeyNames, e.g. the delimiter and 002 for the second.
     ''' </summary>
     Private Sub ReadQuotedText()
-        ReserveCount = ReserveCount + 1
-        ColumnNames(ReserveCount) = Mid(DefaultLabel, Revision, 4)
-        Revision = Revision + 4
+        TokenIndex = TokenIndex + 1
+        Tokens(TokenIndex) = Mid(Formula, FormulaPos, 4)
+        FormulaPos = FormulaPos + 4
     End Sub
 
     ''' <summary>
@@ -27,11 +27,11 @@ Partial Friend NotInheritable Class ExpressionParser
     ''' first; any other text goes to the first series form, which reports it.
     ''' </summary>
     Private Sub ProcessAllRows()
-        If InStr(DefaultLabel, StringTable2.GetText(520949)) = 1 Then
+        If InStr(Formula, StringTable2.GetText(520949)) = 1 Then
             GroupIndex = 2 : ParseExtendedHeader()
-        ElseIf InStr(DefaultLabel, StringTable2.GetText(520623)) = 1 Then
+        ElseIf InStr(Formula, StringTable2.GetText(520623)) = 1 Then
             GroupIndex = 1 : ParseExtendedHeader()
-        ElseIf InStr(DefaultLabel, StringTable2.GetText(521507)) = 1 Then
+        ElseIf InStr(Formula, StringTable2.GetText(521507)) = 1 Then
             GroupIndex = 2 : ParseSeriesHeader()
         Else
             GroupIndex = 1 : ParseSeriesHeader()
@@ -39,11 +39,11 @@ Partial Friend NotInheritable Class ExpressionParser
     End Sub
 
     ''' <summary>
-    ''' Applies the operator or function token MimeType to the value stack ItemQueue (next free
-    ''' slot StreamPosition), as FormulaHelpers.EvaluateFunction does for the filter statements.
+    ''' Applies the operator or function token CurrentToken to the value stack ValueStack (next free
+    ''' slot NextValueSlot), as FormulaHelpers.EvaluateFunction does for the filter statements.
     ''' </summary>
     Private Sub EvaluateFunction()
-        FormulaHelpers.EvaluateFunction(ZoomLevel, CachedItem, CachedEntry, ActiveHandle, LastResult, LinkCount, ReserveCount, TagNames, ItemQueue, StreamPosition, MimeType, _errorMessage, Weights, ThrottleOffset)
+        FormulaHelpers.EvaluateFunction(ZoomLevel, CachedItem, CachedEntry, ActiveHandle, LastResult, LinkCount, TokenIndex, PostfixTokens, ValueStack, NextValueSlot, CurrentToken, _errorMessage, Weights, ThrottleOffset)
     End Sub
 
 End Class

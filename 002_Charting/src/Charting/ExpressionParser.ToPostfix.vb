@@ -7,172 +7,172 @@ Partial Friend NotInheritable Class ExpressionParser
     ''' no token.
     ''' </summary>
     Private Sub ReadFunctionCall()
-        FileCount = InStr(Revision, DefaultLabel, "(")
-        ReportFooter = Mid(DefaultLabel, Revision + 1, FileCount - Revision - 1)
-        ' Leaves Revision on the "(" so that reading resumes at the first argument.
-        Revision = Revision + Len(ReportFooter) + 1
-        BufferOffset = 0
+        OpenParenPos = InStr(FormulaPos, Formula, "(")
+        TokenText = Mid(Formula, FormulaPos + 1, OpenParenPos - FormulaPos - 1)
+        ' Leaves FormulaPos on the "(" so that reading resumes at the first argument.
+        FormulaPos = FormulaPos + Len(TokenText) + 1
+        FunctionIndex = 0
         For _searchIndex = 1 To Tolerances.NFUN
-            If Tolerances.Functions(_searchIndex).Name = ReportFooter Then
-                ReportFooter = Tolerances.Functions(_searchIndex).Code
-                BufferOffset = _searchIndex
+            If Tolerances.Functions(_searchIndex).Name = TokenText Then
+                TokenText = Tolerances.Functions(_searchIndex).Code
+                FunctionIndex = _searchIndex
                 Exit For
             End If
         Next
-        If BufferOffset = 0 Then
-            _errorMessage = Tolerances.MessageTable(533) + "'" + ReportFooter + "'" + Tolerances.MessageTable(534)
+        If FunctionIndex = 0 Then
+            _errorMessage = Tolerances.MessageTable(533) + "'" + TokenText + "'" + Tolerances.MessageTable(534)
             Exit Sub
         End If
         'Test to see if we have function arguments with parens in them
         'This can only work with functions returning values
         '    and taking a fixed number of arguments
-        If InStr("RORIRCRDBITBIDBTE", ReportFooter) > 0 Then
-            ' MajorVersion is the paren depth, starting at 1 inside the call. The scan stops at
+        If InStr("RORIRCRDBITBIDBTE", TokenText) > 0 Then
+            ' ParenDepth is the paren depth, starting at 1 inside the call. The scan stops at
             ' the matching ")", and separators inside nested parens are not counted.
-            BufferSize = 0 : WriteTimeout = Revision + 1 : MajorVersion = 1
-            ContentType = DefaultLabel
-            Do While MajorVersion > 0
-                UserAlias = Mid(DefaultLabel, WriteTimeout, 1)
-                If UserAlias = "(" Then MajorVersion = MajorVersion + 1
-                If UserAlias = ")" Then MajorVersion = MajorVersion - 1
-                If UserAlias = ValueModule.DefaultCode And MajorVersion = 1 Then BufferSize = BufferSize + 1
+            SeparatorCount = 0 : ScanPos = FormulaPos + 1 : ParenDepth = 1
+            ContentType = Formula
+            Do While ParenDepth > 0
+                ScanChar = Mid(Formula, ScanPos, 1)
+                If ScanChar = "(" Then ParenDepth = ParenDepth + 1
+                If ScanChar = ")" Then ParenDepth = ParenDepth - 1
+                If ScanChar = ValueModule.DefaultCode And ParenDepth = 1 Then SeparatorCount = SeparatorCount + 1
                 ' ParseIntervalBounds adds ChecksumSeed to the count and returns in StatusCode
                 ' where to resume. The -1 offsets the increment below.
-                If UserAlias = "|" And MajorVersion = 1 Then
-                    Checksum = WriteTimeout
+                If ScanChar = "|" And ParenDepth = 1 Then
+                    Checksum = ScanPos
                     FormulaHelpers.ParseIntervalBounds(ContentType, SocketTimeout, Checksum, ChecksumSeed, HeaderOffset, HeaderSize, StatusFlags, StatusCode, _errorMessage)
                     If _errorMessage > "" Then Exit Sub
-                    BufferSize = BufferSize + ChecksumSeed
-                    WriteTimeout = StatusCode - 1
+                    SeparatorCount = SeparatorCount + ChecksumSeed
+                    ScanPos = StatusCode - 1
                 End If
-                WriteTimeout = WriteTimeout + 1
+                ScanPos = ScanPos + 1
             Loop
         End If
-        ReserveCount = ReserveCount + 1
-        ColumnNames(ReserveCount) = ReportFooter
+        TokenIndex = TokenIndex + 1
+        Tokens(TokenIndex) = TokenText
         'add change col number if a ranging function is used
-        If InStr("RORIRCRDBITBIDBTE", ReportFooter) > 0 Then
+        If InStr("RORIRCRDBITBIDBTE", TokenText) > 0 Then
             ' For example, a code with two top-level separators becomes the code followed by "2".
-            ColumnNames(ReserveCount) = ReportFooter & BufferSize
+            Tokens(TokenIndex) = TokenText & SeparatorCount
         End If
     End Sub
 
     ''' <summary>
-    ''' ChannelCount is the next free stack slot and ReadTimeout the next free output slot.
+    ''' NextStackSlot is the next free stack slot and NextOutputSlot the next free output slot.
     ''' </summary>
     Private Sub ToPostfix()
-        ReserveCount = 1 : ReadTimeout = 1 : ChannelCount = 1 : StreamPosition = 1
-        Do While ReserveCount <= FileIndex
-            MimeType = ColumnNames(ReserveCount)
-            EncodingName = FormulaHelpers.ClassifyOperator(MimeType)
-            Select Case EncodingName
+        TokenIndex = 1 : NextOutputSlot = 1 : NextStackSlot = 1 : NextValueSlot = 1
+        Do While TokenIndex <= TokenCount
+            CurrentToken = Tokens(TokenIndex)
+            TokenKind = FormulaHelpers.ClassifyOperator(CurrentToken)
+            Select Case TokenKind
                 Case ResourceStrings.GetString(513502), ResourceStrings.GetString(413405), ResourceStrings.GetString(413396)
                     'constants and cell refs should be printed immediately
-                    TagNames(ReadTimeout) = MimeType
-                    ReadTimeout = ReadTimeout + 1
+                    PostfixTokens(NextOutputSlot) = CurrentToken
+                    NextOutputSlot = NextOutputSlot + 1
                 Case "("
                     'open parens go on the stack
-                    ValueNames(ChannelCount) = MimeType
-                    ChannelCount = ChannelCount + 1
+                    OperatorStack(NextStackSlot) = CurrentToken
+                    NextStackSlot = NextStackSlot + 1
                 Case ")"
                     'close parens dumps the stack down to the next open paren
-                    ChannelCount = ChannelCount - 1
-                    If ChannelCount < 0 Then
+                    NextStackSlot = NextStackSlot - 1
+                    If NextStackSlot < 0 Then
                         Error 244
                     Else
-                        Do Until ValueNames(ChannelCount) = "(" Or ValueNames(ChannelCount) = ValueModule.DefaultCode
-                            TagNames(ReadTimeout) = ValueNames(ChannelCount)
-                            ReadTimeout = ReadTimeout + 1
-                            ChannelCount = ChannelCount - 1
-                            If ChannelCount < 0 Then Error 244
+                        Do Until OperatorStack(NextStackSlot) = "(" Or OperatorStack(NextStackSlot) = ValueModule.DefaultCode
+                            PostfixTokens(NextOutputSlot) = OperatorStack(NextStackSlot)
+                            NextOutputSlot = NextOutputSlot + 1
+                            NextStackSlot = NextStackSlot - 1
+                            If NextStackSlot < 0 Then Error 244
                         Loop
                     End If
                 ' A separator flushes the current argument. Unlike ")", it keeps the enclosing "("
-                ' on the stack by advancing ChannelCount again, and the separator itself is
+                ' on the stack by advancing NextStackSlot again, and the separator itself is
                 ' neither output nor pushed.
                 Case ValueModule.DefaultCode
                     'to fix range problem
-                    ChannelCount = ChannelCount - 1
-                    If ChannelCount < 0 Then
+                    NextStackSlot = NextStackSlot - 1
+                    If NextStackSlot < 0 Then
                         Error 244
                     Else
-                        Do Until ValueNames(ChannelCount) = "(" Or ValueNames(ChannelCount) = ValueModule.DefaultCode
-                            TagNames(ReadTimeout) = ValueNames(ChannelCount)
-                            ReadTimeout = ReadTimeout + 1
-                            ChannelCount = ChannelCount - 1
-                            If ChannelCount < 0 Then Error 244
+                        Do Until OperatorStack(NextStackSlot) = "(" Or OperatorStack(NextStackSlot) = ValueModule.DefaultCode
+                            PostfixTokens(NextOutputSlot) = OperatorStack(NextStackSlot)
+                            NextOutputSlot = NextOutputSlot + 1
+                            NextStackSlot = NextStackSlot - 1
+                            If NextStackSlot < 0 Then Error 244
                         Loop
-                        ChannelCount = ChannelCount + 1
+                        NextStackSlot = NextStackSlot + 1
                     End If
                 Case Else
                     'occurs with range , or + or any other operator
-                    PortNumber = ChannelCount - 1
-                    If PortNumber < 1 Then PortNumber = 1
-                    HostName = ValueNames(PortNumber)
+                    StackedIndex = NextStackSlot - 1
+                    If StackedIndex < 1 Then StackedIndex = 1
+                    StackedOperator = OperatorStack(StackedIndex)
                     ' Precedence is taken from the position of the operator's first character in
                     ' OperatorChars, so Functions entries must line up with that string. A
                     ' character not in it gives index 0.
-                    SessionId = Tolerances.Functions(InStr(Tolerances.OperatorChars, Left(MimeType, 1))).Precedence
+                    TokenPrecedence = Tolerances.Functions(InStr(Tolerances.OperatorChars, Left(CurrentToken, 1))).Precedence
                     ' Equal precedence also pops, so operators of one level group left to right.
-                    Do While Tolerances.Functions(InStr(Tolerances.OperatorChars, Left(HostName, 1))).Precedence >= SessionId And ChannelCount > 1 And HostName <> ")" And HostName <> "(" And HostName <> ValueModule.DefaultCode
-                        TagNames(ReadTimeout) = HostName
-                        ReadTimeout = ReadTimeout + 1
-                        ChannelCount = ChannelCount - 1
-                        If ChannelCount < 0 Then
+                    Do While Tolerances.Functions(InStr(Tolerances.OperatorChars, Left(StackedOperator, 1))).Precedence >= TokenPrecedence And NextStackSlot > 1 And StackedOperator <> ")" And StackedOperator <> "(" And StackedOperator <> ValueModule.DefaultCode
+                        PostfixTokens(NextOutputSlot) = StackedOperator
+                        NextOutputSlot = NextOutputSlot + 1
+                        NextStackSlot = NextStackSlot - 1
+                        If NextStackSlot < 0 Then
                             Error 244
                         Else
-                            HostName = ValueNames(ChannelCount)
-                            PortNumber = ChannelCount - 1
-                            If PortNumber < 1 Then PortNumber = 1
-                            HostName = ValueNames(PortNumber)
+                            StackedOperator = OperatorStack(NextStackSlot)
+                            StackedIndex = NextStackSlot - 1
+                            If StackedIndex < 1 Then StackedIndex = 1
+                            StackedOperator = OperatorStack(StackedIndex)
                         End If
                     Loop
-                    ValueNames(ChannelCount) = MimeType
-                    ChannelCount = ChannelCount + 1
+                    OperatorStack(NextStackSlot) = CurrentToken
+                    NextStackSlot = NextStackSlot + 1
             End Select
-            ReserveCount = ReserveCount + 1
+            TokenIndex = TokenIndex + 1
         Loop
         ' Operators left on the stack are emitted, and leftover parens and separators are dropped.
-        Do While ChannelCount > 0
-            ChannelCount = ChannelCount - 1
-            If ValueNames(ChannelCount) <> ")" And ValueNames(ChannelCount) <> "(" And ValueNames(ChannelCount) <> ValueModule.DefaultCode Then
-                TagNames(ReadTimeout) = ValueNames(ChannelCount)
-                ReadTimeout = ReadTimeout + 1
+        Do While NextStackSlot > 0
+            NextStackSlot = NextStackSlot - 1
+            If OperatorStack(NextStackSlot) <> ")" And OperatorStack(NextStackSlot) <> "(" And OperatorStack(NextStackSlot) <> ValueModule.DefaultCode Then
+                PostfixTokens(NextOutputSlot) = OperatorStack(NextStackSlot)
+                NextOutputSlot = NextOutputSlot + 1
             End If
         Loop
-        ' ReadTimeout is one past the last output, so 3 output tokens give ReadTimeout 4 and
+        ' NextOutputSlot is one past the last output, so 3 output tokens give NextOutputSlot 4 and
         ' ReserveIndex 2.
-        ReserveIndex = ReadTimeout - 2
+        ReserveIndex = NextOutputSlot - 2
     End Sub
 
     ''' <summary>
-    ''' This appends to ReportFooter, so the caller must already have put the operand's first
+    ''' This appends to TokenText, so the caller must already have put the operand's first
     ''' character there.
     ''' </summary>
     Private Sub ReadOperand()
         ' in this routine, we parse a constant and put it in our token list
         Dim validChars As String
         validChars = ResourceStrings.GetString(171998) + Tolerances.Separator + ResourceStrings.GetString(523240)
-        RetryCount = Len(DefaultLabel)
-        ReportTitle = Mid(DefaultLabel, Revision + 1, 1)
+        RetryCount = Len(Formula)
+        NextChar = Mid(Formula, FormulaPos + 1, 1)
         ' Past the end, Mid returns "" and InStr with an empty search string returns 1. The length
         ' check is therefore what ends the loop at the end of the text.
-        Do While InStr(validChars, ReportTitle) > 0 And RetryCount >= Revision
-            ReportFooter = ReportFooter + ReportTitle
-            Revision = Revision + 1
+        Do While InStr(validChars, NextChar) > 0 And RetryCount >= FormulaPos
+            TokenText = TokenText + NextChar
+            FormulaPos = FormulaPos + 1
             ' This character also pulls the following character into the constant, whether or not
             ' that character is valid.
-            If ReportTitle = ResourceStrings.GetString(276859) Then
-                ReportFooter = ReportFooter & Mid(DefaultLabel, Revision + 1, 1)
-                Revision = Revision + 1
+            If NextChar = ResourceStrings.GetString(276859) Then
+                TokenText = TokenText & Mid(Formula, FormulaPos + 1, 1)
+                FormulaPos = FormulaPos + 1
             End If
-            ReportTitle = Mid(DefaultLabel, Revision + 1, 1)
+            NextChar = Mid(Formula, FormulaPos + 1, 1)
         Loop
-        Revision = Revision + 1
-        ReserveCount = ReserveCount + 1
-        ColumnNames(ReserveCount) = ReportFooter
+        FormulaPos = FormulaPos + 1
+        TokenIndex = TokenIndex + 1
+        Tokens(TokenIndex) = TokenText
         ' handle null constant
-        If ColumnNames(ReserveCount) = Tolerances.Separator Then ColumnNames(ReserveCount) = Format(-1.7E+308)
+        If Tokens(TokenIndex) = Tolerances.Separator Then Tokens(TokenIndex) = Format(-1.7E+308)
     End Sub
 
     ''' <summary>
@@ -180,35 +180,35 @@ Partial Friend NotInheritable Class ExpressionParser
     ''' "$", "!" and "&amp;" characters.
     ''' </summary>
     Private Sub ReadOperator()
-        If ReportFooter <> ValueModule.DefaultCode And ReportFooter <> ")" Then
-            ReportTitle = Mid(DefaultLabel, Revision + 1, 1)
-            Do While ReportTitle = "$" Or ReportTitle = "!" Or ReportTitle = "&"
+        If TokenText <> ValueModule.DefaultCode And TokenText <> ")" Then
+            NextChar = Mid(Formula, FormulaPos + 1, 1)
+            Do While NextChar = "$" Or NextChar = "!" Or NextChar = "&"
                 ' The same character twice in a row sets _errorMessage and adds no token.
-                If ReportFooter = ReportTitle Then
-                    _errorMessage = Tolerances.MessageTable(494) + "'" + ReportTitle + "' cannot precede a space"
+                If TokenText = NextChar Then
+                    _errorMessage = Tolerances.MessageTable(494) + "'" + NextChar + "' cannot precede a space"
                     Exit Sub
                 Else
-                    ReportFooter = ReportFooter + ReportTitle
-                    Revision = Revision + 1
-                    ReportTitle = Mid(DefaultLabel, Revision + 1, 1)
+                    TokenText = TokenText + NextChar
+                    FormulaPos = FormulaPos + 1
+                    NextChar = Mid(Formula, FormulaPos + 1, 1)
                 End If
             Loop
             'convert possible multiple operators
-            If ReportFooter = ResourceStrings.GetString(523268) Or ReportFooter = ">=" Then
-                ReportFooter = ResourceStrings.GetString(523273)
-            ElseIf ReportFooter = ResourceStrings.GetString(523276) Or ReportFooter = "=>" Then
-                ReportFooter = ResourceStrings.GetString(175841)
+            If TokenText = ResourceStrings.GetString(523268) Or TokenText = ">=" Then
+                TokenText = ResourceStrings.GetString(523273)
+            ElseIf TokenText = ResourceStrings.GetString(523276) Or TokenText = "=>" Then
+                TokenText = ResourceStrings.GetString(175841)
                 'convert < > to <>
-            ElseIf ReportFooter = ResourceStrings.GetString(523281) Or ReportFooter = "><" Then
-                ReportFooter = ResourceStrings.GetString(523286)
-            ElseIf Len(ReportFooter) > 1 Then
+            ElseIf TokenText = ResourceStrings.GetString(523281) Or TokenText = "><" Then
+                TokenText = ResourceStrings.GetString(523286)
+            ElseIf Len(TokenText) > 1 Then
                 _errorMessage = Tolerances.MessageTable(495)
                 Exit Sub
             End If
         End If
-        Revision = Revision + 1
-        ReserveCount = ReserveCount + 1
-        ColumnNames(ReserveCount) = ReportFooter
+        FormulaPos = FormulaPos + 1
+        TokenIndex = TokenIndex + 1
+        Tokens(TokenIndex) = TokenText
     End Sub
 
 End Class

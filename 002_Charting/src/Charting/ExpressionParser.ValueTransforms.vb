@@ -76,7 +76,7 @@ Partial Friend NotInheritable Class ExpressionParser
 
                 ' Commands are checked in index order and the first name that prefixes the label
                 ' wins. PaddingTop counts the leading slash.
-                If Left(DefaultLabel, PaddingTop) = "/" & ReportSettings.Commands(_searchIndex).CommandName Then
+                If Left(Formula, PaddingTop) = "/" & ReportSettings.Commands(_searchIndex).CommandName Then
                     ShiftAmount = _searchIndex
                     Exit For
                 End If
@@ -84,17 +84,17 @@ Partial Friend NotInheritable Class ExpressionParser
         Next
 
         If ShiftAmount = 0 Then
-            _errorMessage = ReportSettings.Messages(546) & ": " & DefaultLabel
+            _errorMessage = ReportSettings.Messages(546) & ": " & Formula
             Return
         Else ' Extract subcommands
             ' Strips "/NAME" so only the subcommands remain, e.g. "/LAG 2" leaves " 2".
-            DefaultLabel = Right(DefaultLabel, Len(DefaultLabel) - PaddingTop)
-            FormatHelpers.ReplaceString(DefaultLabel, "| ")
-            FormatHelpers.ReplaceString(DefaultLabel, " |")
+            Formula = Right(Formula, Len(Formula) - PaddingTop)
+            FormatHelpers.ReplaceString(Formula, "| ")
+            FormatHelpers.ReplaceString(Formula, " |")
         End If
 
         _errorMessage = ""
-        FormulaHelpers.ParseFormulaTokens(DefaultLabel, FrameDelay, TertiaryValues, SocketTimeout, _errorMessage)
+        FormulaHelpers.ParseFormulaTokens(Formula, FrameDelay, TertiaryValues, SocketTimeout, _errorMessage)
 
         If _errorMessage = "" Then 'No reading errors in subcommands
 

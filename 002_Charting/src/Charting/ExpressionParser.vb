@@ -82,17 +82,17 @@ Namespace Charting
         Private Generation As Integer
         Private ProfileName As String
         Private RetryCount As Integer
-        Private SessionId As Integer
-        Private HostName As String
-        Private PortNumber As Integer
-        Private ChannelCount As Integer
-        Private ReadTimeout As Integer
-        Private UserAlias As String
-        Private WriteTimeout As Integer
-        Private BufferSize As Integer
-        Private BufferOffset As Integer
-        Private FileCount As Integer
-        Private FileIndex As Integer
+        Private TokenPrecedence As Integer
+        Private StackedOperator As String
+        Private StackedIndex As Integer
+        Private NextStackSlot As Integer
+        Private NextOutputSlot As Integer
+        Private ScanChar As String
+        Private ScanPos As Integer
+        Private SeparatorCount As Integer
+        Private FunctionIndex As Integer
+        Private OpenParenPos As Integer
+        Private TokenCount As Integer
         Private Latitude As Double
         Private Longitude As Double
         Private DisplayTitle As String
@@ -109,15 +109,15 @@ Namespace Charting
         Private WarningCount As Integer
         Private InfoCount As Integer
         Private CounterValue As Integer
-        Private ReportTitle As String
-        Private ReportFooter As String
+        Private NextChar As String
+        Private TokenText As String
         Private ExpiryDays As Integer
         Private Description As String
         Private Comment As String
-        Private Revision As Integer
+        Private FormulaPos As Integer
         Private Author As String
         Private License As String
-        Private MajorVersion As Integer
+        Private ParenDepth As Integer
         Private MinorVersion As Integer
         Private Tag As String
         Private LinkCount As Integer
@@ -132,10 +132,10 @@ Namespace Charting
         Private Checksum As Integer
         Private ChecksumSeed As Integer
         Private ContentType As String
-        Private EncodingName As String
-        Private MimeType As String
+        Private TokenKind As String
+        Private CurrentToken As String
         Private ByteCount As Integer
-        Private StreamPosition As Integer
+        Private NextValueSlot As Integer
         Private StreamLength As Integer
         Private StreamFlags As Integer
         Private AlignmentPadding As Integer
@@ -146,13 +146,13 @@ Namespace Charting
         ''' value, not only this class.
         ''' </summary>
         Friend ExportedLimit As Integer
-        Private ReserveCount As Integer
+        Private TokenIndex As Integer
         Private ReserveIndex As Integer
         Private OwnerName As String
         Private _searchIndex As Integer
         Private GroupCount As Integer
         Private GroupIndex As Integer
-        Private BackupPath As String
+        Private FormulaAsTyped As String
         Private ThrottleLimit As Integer
         Private ThrottleCount As Integer
         Private ThrottleWindow As Integer
@@ -193,7 +193,7 @@ Namespace Charting
         Private LastResult As Object
         Private PendingRequest As Object
         Private ActiveContext As Object
-        Private ItemQueue() As Object
+        Private ValueStack() As Object
         Private TaskQueue() As Object
         Private CallbackList() As Object
         Private DeferredList() As Object
@@ -205,12 +205,12 @@ Namespace Charting
         Private ValueSnapshot() As ValueModule.ValueType
         Private RecordEntries() As ImportSettings.RecordEntry
         Private KeyNames() As String
-        Private ValueNames() As String
-        Private TagNames() As String
-        Private ColumnNames() As String
+        Private OperatorStack() As String
+        Private PostfixTokens() As String
+        Private Tokens() As String
         Private LookupTable() As Object
         Private SectionRecords() As ImportSettings.SectionRecord
         Private ScanOffset As Integer
-        Private DefaultLabel As String
+        Private Formula As String
     End Class
 End Namespace
