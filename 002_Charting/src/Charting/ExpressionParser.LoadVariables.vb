@@ -18,16 +18,16 @@ Namespace Charting
 				Formula = expression
 				IsReady = quiet
 				status = 0
-				SocketPort = 2000
-				ReDim ValueStack(SocketPort)
-				ReDim OperatorStack(SocketPort)
-				ReDim PostfixTokens(SocketPort)
-				ReDim Tokens(SocketPort)
-				ReDim LookupTable(SocketPort)
-				ReDim SectionRecords(SocketPort)
+				TokenCapacity = 2000
+				ReDim ValueStack(TokenCapacity)
+				ReDim OperatorStack(TokenCapacity)
+				ReDim PostfixTokens(TokenCapacity)
+				ReDim Tokens(TokenCapacity)
+				ReDim LookupTable(TokenCapacity)
+				ReDim SectionRecords(TokenCapacity)
 				RandomSource.Seed(0)
 				ReDim ObjectItems(0)
-				SocketTimeout = ReportSettings.SortColumnIndex
+				ColumnLimit = ReportSettings.SortColumnIndex
 				ReDim TaggedObjects(ReportSettings.SortColumnIndex)
 				ReDim IndexList(ReportSettings.SortColumnIndex)
 				_errorMessage = ""
@@ -288,7 +288,7 @@ Namespace Charting
 										ChecksumSeed = 0
 										Checksum = InStr(ContentType, StringTable2.GetText(318739))
 										If Checksum > 0 Then
-											FormulaHelpers.ParseIntervalBounds(ContentType, SocketTimeout, Checksum, ChecksumSeed, HeaderOffset, HeaderSize, StatusFlags, StatusCode, _errorMessage)
+											FormulaHelpers.ParseIntervalBounds(ContentType, ColumnLimit, Checksum, ChecksumSeed, HeaderOffset, HeaderSize, StatusFlags, StatusCode, _errorMessage)
 											If _errorMessage > "" Then
 												GoTo Failed
 											End If

@@ -118,7 +118,7 @@ Partial Friend NotInheritable Class ExpressionParser
             _searchIndex = InStr(Formula, StringTable2.GetText(522956))
 			' A second 522956 gives message 530. A single one resets Weights.
 			If InStr(_searchIndex + 1, Formula, StringTable2.GetText(522956)) Then _errorMessage = ReportSettings.Messages(530) : Return
-			ReDim Weights(SocketTimeout)
+			ReDim Weights(ColumnLimit)
 		End If 
         Formula = FormatHelpers.ReplaceText(Formula, StringTable2.GetText(522965), StringTable2.GetText(521985))
 		ItemIndex = Len(Formula)
@@ -186,10 +186,10 @@ Partial Friend NotInheritable Class ExpressionParser
 		End If 
 		ExportedLimit = 0
 		InfoCount = 1
-        ReDim OrderIndices(SocketTimeout)
+        ReDim OrderIndices(ColumnLimit)
 		ReDim SortedOffsets(InfoCount)
 		WarningCount = 0
-        For _searchIndex = 1 To SocketTimeout
+        For _searchIndex = 1 To ColumnLimit
             ErrorCode = ReportSettings.VariableOrder(_searchIndex)
             If InStr(Formula, ReportSettings.VariableNames(ErrorCode)) > 0 Then 'Variable used is ErrorCode
 
@@ -261,54 +261,54 @@ Partial Friend NotInheritable Class ExpressionParser
                 If Len(_errorMessage) > 0 Then Exit Sub
             ElseIf TokenText = StringTable2.GetText(498776) Then
                 NextChar = Mid(Formula, FormulaPos + 1, 1)
-                If NextChar = StringTable2.GetText(318739) Then RecordCount = 1 Else RecordCount = 0
-                DisplaySubtitle = ""
-                DisplayTitle = ""
+                If NextChar = StringTable2.GetText(318739) Then RangeMarkCount = 1 Else RangeMarkCount = 0
+                FirstColumnText = ""
+                LastColumnText = ""
                 ' The chars after the 498776 marker build the first index. After one 318739 they
                 ' build the second. A second 318739 gives message 491.
                 Do While InStr(StringTable2.GetText(523046), NextChar) > 0 And FormulaPos <= ItemIndex
                     FormulaPos = FormulaPos + 1
                     TokenText = TokenText & NextChar
                     If InStr(StringTable2.GetText(522991), NextChar) = 0 Then
-                        If RecordCount = 0 Then
-                            DisplaySubtitle = DisplaySubtitle & NextChar
+                        If RangeMarkCount = 0 Then
+                            FirstColumnText = FirstColumnText & NextChar
                         Else
-                            DisplayTitle = DisplayTitle & NextChar
+                            LastColumnText = LastColumnText & NextChar
                         End If
                     End If
                     NextChar = Mid(Formula, FormulaPos + 1, 1)
                     If NextChar = StringTable2.GetText(318739) Then
-                        RecordCount = RecordCount + 1
-                        If RecordCount > 1 Then _errorMessage = ReportSettings.Messages(491) : Exit Sub
+                        RangeMarkCount = RangeMarkCount + 1
+                        If RangeMarkCount > 1 Then _errorMessage = ReportSettings.Messages(491) : Exit Sub
                     End If
                 Loop
                 StreamLength = StreamLength + 1
                 FormulaPos = FormulaPos + 1
                 TokenIndex = TokenIndex + 1
                 Tokens(TokenIndex) = TokenText
-                Longitude = Int(MathHelper.ParseIntegerPart(DisplaySubtitle))
-                ' The first index must be between 1 and SocketTimeout.
-                If Longitude <= 0.0# Or Longitude > SocketTimeout Then
+                FirstColumn = Int(MathHelper.ParseIntegerPart(FirstColumnText))
+                ' The first index must be between 1 and ColumnLimit.
+                If FirstColumn <= 0.0# Or FirstColumn > ColumnLimit Then
                     _errorMessage = ConditionChecker.ConvertStatement(Formula, TokenText, ExportedLimit, SortedOffsets)
                     Exit Sub
                 End If
-                Latitude = Int(MathHelper.ParseIntegerPart(DisplayTitle))
+                LastColumn = Int(MathHelper.ParseIntegerPart(LastColumnText))
                 ' A second index of 0 means there is none. Otherwise it must be in range, and the
                 ' pair is stored in ascending order. Example: 5 then 2 stores HeaderOffset 2,
                 ' HeaderSize 5.
-                If Latitude <> 0.0# Then
-                    If Latitude <= 0.0# Or Latitude > SocketTimeout Then
+                If LastColumn <> 0.0# Then
+                    If LastColumn <= 0.0# Or LastColumn > ColumnLimit Then
                         _errorMessage = ConditionChecker.ConvertStatement(Formula, TokenText, ExportedLimit, SortedOffsets)
                         Exit Sub
                     End If
-                    If Latitude > 0.0# Then
-                        If Longitude > Latitude Then
-                            MathHelper.SwapValues(Longitude, Latitude)
+                    If LastColumn > 0.0# Then
+                        If FirstColumn > LastColumn Then
+                            MathHelper.SwapValues(FirstColumn, LastColumn)
                         End If
                     End If
                 End If
-                SectionRecords(StreamLength).HeaderOffset = CInt(Longitude)
-                SectionRecords(StreamLength).HeaderSize = CInt(Latitude)
+                SectionRecords(StreamLength).HeaderOffset = CInt(FirstColumn)
+                SectionRecords(StreamLength).HeaderSize = CInt(LastColumn)
             ElseIf StringTable2.GetText(175864) = TokenText Then
                 ReadQuotedText()
             ElseIf InStr(operandChars, TokenText) > 0 Then

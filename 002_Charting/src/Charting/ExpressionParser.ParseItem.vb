@@ -46,7 +46,7 @@ Namespace Charting
                     If SourcePath = StringTable2.GetText(185264) Then
                         TargetPath = StringTable2.GetText(172067)
                     Else
-                        For _searchIndex = 1 To SocketTimeout
+                        For _searchIndex = 1 To ColumnLimit
                             If ReportSettings.VarNames(_searchIndex) = SourcePath Then
                                 TargetPath = StringTable2.GetText(498776) & Format(_searchIndex)
                                 Exit For
@@ -64,19 +64,19 @@ Namespace Charting
                         _errorMessage = ReportSettings.Messages(518)
                         Exit Sub
                     End If
-                    Longitude = MathHelper.ParseIntegerPart(Right(TargetPath, StartIndex - 1))
-                    ' Column numbers are valid only from 1 to SocketTimeout.
-                    If Longitude < 1 Or Longitude > SocketTimeout Then
+                    FirstColumn = MathHelper.ParseIntegerPart(Right(TargetPath, StartIndex - 1))
+                    ' Column numbers are valid only from 1 to ColumnLimit.
+                    If FirstColumn < 1 Or FirstColumn > ColumnLimit Then
                         _errorMessage = ReportSettings.Messages(519) & StringTable2.GetText(50052) & TargetPath
                         Exit Sub
                     End If
-                    PrimaryRecords(ColumnCount).NewValue = Longitude
+                    PrimaryRecords(ColumnCount).NewValue = FirstColumn
                     PrimaryRecords(ColumnCount).VarType = 2
                     ' Every column reference adds an entry to ExtraValues starting at index 1, so
                     ' element 0 stays unused.
                     RowCount += 1
                     ReDim Preserve ExtraValues(RowCount)
-                    ExtraValues(RowCount).VarNo = CInt(Longitude)
+                    ExtraValues(RowCount).VarNo = CInt(FirstColumn)
                     ExtraValues(RowCount).InternalType = BRAVATRO.Enums._InternalType.Text
                 ElseIf Left(TargetPath, 1) = StringTable2.GetText(175864) Then
                     ' Takes the marker plus three digits. The digits are the KeyNames index, so a

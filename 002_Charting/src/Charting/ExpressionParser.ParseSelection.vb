@@ -21,7 +21,7 @@ Namespace Charting
                 ConfigPath = Trim(UCase(Left(FormulaAsTyped, BorderWidth - 1)))
                 Call FormatHelpers.AssignStringCode(ConfigPath, StringTable2.GetText(50052))
                 ReDim ValueBuffer(1)
-                Call FormulaHelpers.ParseFormulaTokens(ConfigPath, SliceIndex, ValueBuffer, SocketTimeout, _errorMessage)
+                Call FormulaHelpers.ParseFormulaTokens(ConfigPath, SliceIndex, ValueBuffer, ColumnLimit, _errorMessage)
                 ' Exactly one source column must be named. A list of columns, or none, is
                 ' rejected.
                 If SliceIndex <> 1 Then
@@ -106,8 +106,8 @@ Namespace Charting
                     ExtraValues(RowCount) = ValueBuffer(1)
                     WarningCount = FillLevel
 
-                    ' Indexed by VarNo, so no column number used here may exceed SocketTimeout.
-                    ReDim OrderIndices(SocketTimeout)
+                    ' Indexed by VarNo, so no column number used here may exceed ColumnLimit.
+                    ReDim OrderIndices(ColumnLimit)
 
                     ' WarningCount becomes the smallest last-filled row across all listed columns.
                     ' Rows past it count as missing, so a shorter column never yields a stale
@@ -123,7 +123,7 @@ Namespace Charting
                     Next _searchIndex
 
                     ReDim ObjectItems(TargetCount)
-                    ReDim DeferredList(SocketTimeout)
+                    ReDim DeferredList(ColumnLimit)
                     PageHeight = SecondaryValues(1).VarNo
                     For TableIndex = ThrottleCount To ThrottleWindow
                         Call ExportHelpers.ApplyRowValues(TableIndex, RowCount, ExtraValues, TaggedObjects, TableCount)

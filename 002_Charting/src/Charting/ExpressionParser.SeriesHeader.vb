@@ -40,16 +40,16 @@ Partial Friend NotInheritable Class ExpressionParser
         End If
         ' Drops the mode digit and the character after it.
         ConfigPath = Right(ConfigPath, Len(ConfigPath) - 2)
-        FormulaHelpers.ParseFormulaTokens(ConfigPath, SliceIndex, ValueBuffer, SocketTimeout, _errorMessage)
+        FormulaHelpers.ParseFormulaTokens(ConfigPath, SliceIndex, ValueBuffer, ColumnLimit, _errorMessage)
         If _errorMessage > "" Then Exit Sub
 
         'SET VARLIST IN LIST ORDER
-        ReDim TertiaryValues(SocketTimeout)
+        ReDim TertiaryValues(ColumnLimit)
         SliceCount = 0
         FormulaHelpers.MergeVarNumbers(SliceCount, TargetCount, SecondaryValues, TertiaryValues)
         FormulaHelpers.MergeVarNumbers(SliceCount, SliceIndex, ValueBuffer, TertiaryValues)
 
-        ReDim OrderIndices(SocketTimeout)
+        ReDim OrderIndices(ColumnLimit)
         ' Starting at 2 leaves the first merged entry out of the row count.
         For _searchIndex = 2 To SliceCount
             ErrorCode = TertiaryValues(_searchIndex).VarNo
@@ -166,13 +166,13 @@ Partial Friend NotInheritable Class ExpressionParser
         End If
         ConfigPath = Right(ConfigPath, Len(ConfigPath) - LineCount)
 
-        FormulaHelpers.ParseFormulaTokens(ConfigPath, SliceIndex, ValueBuffer, SocketTimeout, _errorMessage)
+        FormulaHelpers.ParseFormulaTokens(ConfigPath, SliceIndex, ValueBuffer, ColumnLimit, _errorMessage)
         If _errorMessage > "" Then Exit Sub
 
         ' The target must be a single name.
         If SliceIndex > 1 Then _errorMessage = ReportSettings.Messages(500) : Exit Sub 'New var list contains more than 1 name
 
-        ReDim OrderIndices(SocketTimeout)
+        ReDim OrderIndices(ColumnLimit)
         For _searchIndex = 1 To SliceIndex
             ErrorCode = ValueBuffer(_searchIndex).VarNo
             OrderIndices(ErrorCode) = ExportHelpers.FindLastFilledRow(ErrorCode, WeightIndex)
@@ -185,7 +185,7 @@ Partial Friend NotInheritable Class ExpressionParser
 
         'PUT VARS INTO COLUMN ORDER
         ValueBuffer(1).InternalType = BRAVATRO.Enums._InternalType.Text
-        ReDim TertiaryValues(SocketTimeout)
+        ReDim TertiaryValues(ColumnLimit)
         SliceCount = 0
         ReDim ObjectItems(WarningCount)
         LineCount = ValueBuffer(1).VarNo

@@ -40,7 +40,7 @@ Partial Friend NotInheritable Class ExpressionParser
                 ' where to resume. The -1 offsets the increment below.
                 If ScanChar = "|" And ParenDepth = 1 Then
                     Checksum = ScanPos
-                    FormulaHelpers.ParseIntervalBounds(ContentType, SocketTimeout, Checksum, ChecksumSeed, HeaderOffset, HeaderSize, StatusFlags, StatusCode, _errorMessage)
+                    FormulaHelpers.ParseIntervalBounds(ContentType, ColumnLimit, Checksum, ChecksumSeed, HeaderOffset, HeaderSize, StatusFlags, StatusCode, _errorMessage)
                     If _errorMessage > "" Then Exit Sub
                     SeparatorCount = SeparatorCount + ChecksumSeed
                     ScanPos = StatusCode - 1

@@ -94,7 +94,7 @@ Partial Friend NotInheritable Class ExpressionParser
         End If
 
         _errorMessage = ""
-        FormulaHelpers.ParseFormulaTokens(Formula, FrameDelay, TertiaryValues, SocketTimeout, _errorMessage)
+        FormulaHelpers.ParseFormulaTokens(Formula, FrameDelay, TertiaryValues, ColumnLimit, _errorMessage)
 
         If _errorMessage = "" Then 'No reading errors in subcommands
 

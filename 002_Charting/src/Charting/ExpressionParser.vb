@@ -93,11 +93,11 @@ Namespace Charting
         Private FunctionIndex As Integer
         Private OpenParenPos As Integer
         Private TokenCount As Integer
-        Private Latitude As Double
-        Private Longitude As Double
-        Private DisplayTitle As String
-        Private DisplaySubtitle As String
-        Private RecordCount As Integer
+        Private LastColumn As Double
+        Private FirstColumn As Double
+        Private LastColumnText As String
+        Private FirstColumnText As String
+        Private RangeMarkCount As Integer
         Private RecordIndex As Integer
         Private RecordLimit As Integer
         ''' <summary>
@@ -164,8 +164,8 @@ Namespace Charting
         ''' This is a separate field from ErrorMessage above, despite the similar name.
         ''' </summary>
         Private _errorMessage As String
-        Private SocketTimeout As Integer
-        Private SocketPort As Integer
+        Private ColumnLimit As Integer
+        Private TokenCapacity As Integer
         ''' <summary>
         ''' None of these arrays is declared with bounds, so each is Nothing until some part of the
         ''' class assigns or ReDims it. Reading its Length or an element before then throws a
