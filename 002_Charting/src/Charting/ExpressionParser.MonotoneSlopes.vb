@@ -9,7 +9,7 @@ Partial Friend NotInheritable Class ExpressionParser
 
     Private Sub Prepare()
 
-        ' TaskQueue and DeferredList are indexed 1 to MaxWidth, so both need at least MaxWidth + 1
+        ' SourceValues and DeferredList are indexed 1 to MaxWidth, so both need at least MaxWidth + 1
         ' entries; index 0 is unused.
         MaxWidth = FillLevel
 
@@ -26,10 +26,10 @@ Partial Friend NotInheritable Class ExpressionParser
         ResourceVersion = 0
         For TableIndex = 1 To MaxWidth
 
-            If TaskQueue(TableIndex) <> -1.7E+308 Then
+            If SourceValues(TableIndex) <> -1.7E+308 Then
 
                 'Store nonmissing x value.'
-                _currentValue = TaskQueue(TableIndex)
+                _currentValue = SourceValues(TableIndex)
                 ' Setting the loop variable past MaxWidth ends the scan at the first regular
                 ' value, so ResourceVersion is the count of leading missing points.
                 TableIndex = MaxWidth + 1
@@ -59,7 +59,7 @@ Partial Friend NotInheritable Class ExpressionParser
             For TableIndex = 1 To ResourceVersion
 
                 ' Leading missing points repeat the first regular value.
-                TaskQueue(TableIndex) = _currentValue
+                SourceValues(TableIndex) = _currentValue
 
             Next TableIndex
 
@@ -67,7 +67,7 @@ Partial Friend NotInheritable Class ExpressionParser
 
         MinWidth = ResourceVersion + 1
         LastPageNumber = MaxWidth
-        Do While TaskQueue(LastPageNumber) = -1.7E+308 And LastPageNumber > 0
+        Do While SourceValues(LastPageNumber) = -1.7E+308 And LastPageNumber > 0
 
             LastPageNumber -= 1
 
@@ -85,7 +85,7 @@ Partial Friend NotInheritable Class ExpressionParser
             ' Trailing missing points repeat the last regular value.
             For TableIndex = MaxWidth To LastPageNumber + 1 Step -1
 
-                TaskQueue(TableIndex) = TaskQueue(LastPageNumber)
+                SourceValues(TableIndex) = SourceValues(LastPageNumber)
 
             Next TableIndex
 
@@ -96,13 +96,13 @@ Partial Friend NotInheritable Class ExpressionParser
 
             ' Each filled point becomes the left end for the next one, so a gap moves halfway each
             ' step; for example, 10, missing, missing, 20 becomes 15 and then 17.5.
-            If TaskQueue(TableIndex) = -1.7E+308 Then
+            If SourceValues(TableIndex) = -1.7E+308 Then
 
                 'special x found. '
                 FirstPageNumber = TableIndex + 1
 
                 'find next regular value.'
-                Do While TaskQueue(FirstPageNumber) = -1.7E+308 And FirstPageNumber < MaxWidth
+                Do While SourceValues(FirstPageNumber) = -1.7E+308 And FirstPageNumber < MaxWidth
 
                     FirstPageNumber += 1
 
@@ -116,7 +116,7 @@ Partial Friend NotInheritable Class ExpressionParser
                 End If
 
                 'average the two end points.'
-                TaskQueue(TableIndex) = (TaskQueue(TableIndex - 1) + TaskQueue(FirstPageNumber)) / 2
+                SourceValues(TableIndex) = (SourceValues(TableIndex - 1) + SourceValues(FirstPageNumber)) / 2
 
             End If
 
@@ -124,7 +124,7 @@ Partial Friend NotInheritable Class ExpressionParser
 
         For _searchIndex = 1 To MaxWidth
 
-            ObjectItems(_searchIndex) = TaskQueue(_searchIndex)
+            ObjectItems(_searchIndex) = SourceValues(_searchIndex)
 
         Next _searchIndex
 

@@ -94,14 +94,14 @@ Partial Friend NotInheritable Class ExpressionParser
         End If
 
         _errorMessage = ""
-        FormulaHelpers.ParseFormulaTokens(Formula, FrameDelay, TertiaryValues, ColumnLimit, _errorMessage)
+        FormulaHelpers.ParseFormulaTokens(Formula, SourceVarCount, TertiaryValues, ColumnLimit, _errorMessage)
 
         If _errorMessage = "" Then 'No reading errors in subcommands
 
-            If FrameDelay <> TargetCount Then
+            If SourceVarCount <> TargetCount Then
                 _errorMessage = ReportSettings.Messages(545)
                 Return
-            ElseIf FrameDelay < 1 Then 'No variables were selected, so no procesing is possible
+            ElseIf SourceVarCount < 1 Then 'No variables were selected, so no procesing is possible
                 _errorMessage = ReportSettings.Messages(544)
                 Return
             End If
@@ -125,12 +125,12 @@ Partial Friend NotInheritable Class ExpressionParser
 
                 ' The arrays are 1-based and index 0 is unused.
                 ReDim DeferredList(FillLevel)
-                ReDim TaskQueue(FillLevel)
+                ReDim SourceValues(FillLevel)
 
                 ExportHelpers.FillValueInfo(ExtraValues(1))
                 For TableIndex = 1 To FillLevel
                     ExportHelpers.ApplyRowValues(TableIndex, 1, ExtraValues, TaggedObjects, TableCount)
-                    TaskQueue(TableIndex) = TaggedObjects(ExtraValues(1).VarNo)
+                    SourceValues(TableIndex) = TaggedObjects(ExtraValues(1).VarNo)
                 Next
 
                 'Program transform:
@@ -173,7 +173,7 @@ Partial Friend NotInheritable Class ExpressionParser
 
             ' The buffers are shrunk only after every variable has been processed.
             ReDim DeferredList(0)
-            ReDim TaskQueue(0)
+            ReDim SourceValues(0)
 
         End If
 
@@ -197,7 +197,7 @@ Partial Friend NotInheritable Class ExpressionParser
 
         For TableIndex = LagLength + 1 To FillLevel
             ' With a lag of 2, row 3 takes row 1 and rows 1 and 2 are missing.
-            DeferredList(TableIndex) = TaskQueue(TableIndex - LagLength)
+            DeferredList(TableIndex) = SourceValues(TableIndex - LagLength)
         Next TableIndex
     End Sub
 
@@ -218,7 +218,7 @@ Partial Friend NotInheritable Class ExpressionParser
 
         For TableIndex = 1 To FillLevel - LagLength
             ' With a lead of 2 over 5 rows, row 1 takes row 3 and rows 4 and 5 are missing.
-            DeferredList(TableIndex) = TaskQueue(TableIndex + LagLength)
+            DeferredList(TableIndex) = SourceValues(TableIndex + LagLength)
         Next TableIndex
     End Sub
 
@@ -243,8 +243,8 @@ Partial Friend NotInheritable Class ExpressionParser
             Density = 0
             BatchSize = 0
             For _searchIndex = 1 To LagLength
-                _currentValue = TaskQueue(TableIndex - _searchIndex + 1)
-                If TaskQueue(TableIndex - _searchIndex + 1) <> -1.7E+308 Then
+                _currentValue = SourceValues(TableIndex - _searchIndex + 1)
+                If SourceValues(TableIndex - _searchIndex + 1) <> -1.7E+308 Then
                     BatchSize += 1
                     Density += _currentValue
                 End If
@@ -261,7 +261,7 @@ Partial Friend NotInheritable Class ExpressionParser
     End Sub
 
     Private Sub CompactValidValues()
-        RankUtilities.SortValues(ExtraValues(1).DataType, FillLevel, TaskQueue)
+        RankUtilities.SortValues(ExtraValues(1).DataType, FillLevel, SourceValues)
 
         ColorDepth = 0 'Number of valid values in reconstructed variable.
 
@@ -269,16 +269,16 @@ Partial Friend NotInheritable Class ExpressionParser
         For TableIndex = 1 To FillLevel
             _isMissing = False
 
-            Select Case VarType(TaskQueue(TableIndex))
+            Select Case VarType(SourceValues(TableIndex))
                 Case VariantType.Short, VariantType.Integer, _
                      VariantType.Single, VariantType.Double, _
                      VariantType.Currency, VariantType.Date
-                    If TaskQueue(TableIndex) = -1.7E+308 Then
+                    If SourceValues(TableIndex) = -1.7E+308 Then
                         _isMissing = True
                     End If
                 Case VariantType.String
 
-                    If TaskQueue(TableIndex) = "" Then
+                    If SourceValues(TableIndex) = "" Then
                         _isMissing = True
                     End If
                 Case Else
@@ -291,7 +291,7 @@ Partial Friend NotInheritable Class ExpressionParser
                 ColorDepth += 1
                 ' Valid values are packed upward in their original order, e.g. 5, missing, 7
                 ' becomes 5, 7, missing.
-                DeferredList(ColorDepth) = TaskQueue(TableIndex)
+                DeferredList(ColorDepth) = SourceValues(TableIndex)
             End If
         Next TableIndex
 
@@ -302,22 +302,22 @@ Partial Friend NotInheritable Class ExpressionParser
     End Sub
 
     ' The rank, normal-score and standardizing transforms. Like the other program transforms they
-    ' read the variable from TaskQueue(1..FillLevel) and write the result to DeferredList; a missing
+    ' read the variable from SourceValues(1..FillLevel) and write the result to DeferredList; a missing
     ' value (-1.7E+308, text or empty) stays missing and is left out of the ranks and the moments.
 
-    ''' <summary>Reads the valid numbers of TaskQueue: their values and rows, 1-based.</summary>
+    ''' <summary>Reads the valid numbers of SourceValues: their values and rows, 1-based.</summary>
     Private Function CollectValidNumbers(ByRef values() As Double, ByRef rows() As Integer) As Integer
         Dim n As Integer = 0
         ReDim values(FillLevel)
         ReDim rows(FillLevel)
         For row As Integer = 1 To FillLevel
             DeferredList(row) = -1.7E+308
-            Select Case VarType(TaskQueue(row))
+            Select Case VarType(SourceValues(row))
                 Case VariantType.Short, VariantType.Integer, VariantType.Long, _
                      VariantType.Single, VariantType.Double, VariantType.Decimal
-                    If CDbl(TaskQueue(row)) <> -1.7E+308 Then
+                    If CDbl(SourceValues(row)) <> -1.7E+308 Then
                         n += 1
-                        values(n) = CDbl(TaskQueue(row))
+                        values(n) = CDbl(SourceValues(row))
                         rows(n) = row
                     End If
             End Select

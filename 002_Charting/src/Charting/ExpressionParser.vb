@@ -62,7 +62,7 @@ Namespace Charting
         Private BatchSize As Integer
         Private Density As Double
         Private TimeoutSeconds As Integer
-        Private FrameDelay As Integer
+        Private SourceVarCount As Integer
         Private ShiftAmount As Integer
         Private PaddingTop As Integer
         Private PaddingLeft As Integer
@@ -194,7 +194,7 @@ Namespace Charting
         Private PendingRequest As Object
         Private ActiveContext As Object
         Private ValueStack() As Object
-        Private TaskQueue() As Object
+        Private SourceValues() As Object
         Private CallbackList() As Object
         Private DeferredList() As Object
         Private DefaultValue As Object
