@@ -209,10 +209,10 @@ Namespace Charting
 					For TokenIndex = 1 To ReserveIndex
 						savedNames(TokenIndex) = PostfixTokens(TokenIndex)
 					Next
-					If ExportedLimit > 0 Then
-						ReDim ExtraValues(ExportedLimit)
-						For _searchIndex = 1 To ExportedLimit
-							ExtraValues(_searchIndex).VarNo = SortedOffsets(_searchIndex)
+					If UsedVarCount > 0 Then
+						ReDim ExtraValues(UsedVarCount)
+						For _searchIndex = 1 To UsedVarCount
+							ExtraValues(_searchIndex).VarNo = UsedVarNumbers(_searchIndex)
 							ExtraValues(_searchIndex).InternalType = BRAVATRO.Enums._InternalType.TextOrNumeric
 						Next
 					End If
@@ -223,10 +223,10 @@ Namespace Charting
 						GoTo Failed
 					End If
 					For TableIndex = ThrottleCount To ThrottleWindow
-						If ExportedLimit > 0 Then
-							ExportHelpers.ApplyRowValues(TableIndex, ExportedLimit, ExtraValues, TaggedObjects, TableCount)
+						If UsedVarCount > 0 Then
+							ExportHelpers.ApplyRowValues(TableIndex, UsedVarCount, ExtraValues, TaggedObjects, TableCount)
 							If TableCount > 0 Then
-								For AlignmentPadding = 1 To ExportedLimit
+								For AlignmentPadding = 1 To UsedVarCount
 									If ExtraValues(AlignmentPadding).IsMissing Then
 										' -1.7E+308 is the missing-value marker used throughout
 										' this loop.

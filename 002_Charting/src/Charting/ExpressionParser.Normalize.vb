@@ -184,23 +184,23 @@ Partial Friend NotInheritable Class ExpressionParser
 				End If 
 			Loop Until FormulaPos >= ItemIndex
 		End If 
-		ExportedLimit = 0
+		UsedVarCount = 0
 		InfoCount = 1
         ReDim OrderIndices(ColumnLimit)
-		ReDim SortedOffsets(InfoCount)
+		ReDim UsedVarNumbers(InfoCount)
 		WarningCount = 0
         For _searchIndex = 1 To ColumnLimit
             ErrorCode = ReportSettings.VariableOrder(_searchIndex)
             If InStr(Formula, ReportSettings.VariableNames(ErrorCode)) > 0 Then 'Variable used is ErrorCode
 
-                ExportedLimit = ExportedLimit + 1
-                ' SortedOffsets grows in steps of 10 and is 1-based, with ExportedLimit as its
+                UsedVarCount = UsedVarCount + 1
+                ' UsedVarNumbers grows in steps of 10 and is 1-based, with UsedVarCount as its
                 ' count.
-                If ExportedLimit > InfoCount Then
+                If UsedVarCount > InfoCount Then
                     InfoCount = InfoCount + 10
-                    ReDim Preserve SortedOffsets(InfoCount)
+                    ReDim Preserve UsedVarNumbers(InfoCount)
                 End If
-                SortedOffsets(ExportedLimit) = ErrorCode
+                UsedVarNumbers(UsedVarCount) = ErrorCode
                 OrderIndices(ErrorCode) = ExportHelpers.FindLastFilledRow(ErrorCode, WeightIndex)
                 ' WarningCount holds the largest last-filled row among the used variables.
                 If WarningCount < OrderIndices(ErrorCode) Then WarningCount = OrderIndices(ErrorCode)
@@ -211,21 +211,21 @@ Partial Friend NotInheritable Class ExpressionParser
 			End If 
 		Next _searchIndex
 		' With the range marker, every variable between the lowest and highest used one counts as
-		' used. Example: used 7 and 3 give ExportedLimit 5 and offsets 3,4,5,6,7.
+		' used. Example: used 7 and 3 give UsedVarCount 5 and offsets 3,4,5,6,7.
 		If InStr(Formula, StringTable2.GetText(522991)) > 0 Then
-			RecordLimit = SortedOffsets(1)
+			RecordLimit = UsedVarNumbers(1)
 			RecordIndex = RecordLimit
 			WarningCount = 0
-            For _searchIndex = 2 To ExportedLimit
-                If SortedOffsets(_searchIndex) > RecordLimit Then RecordLimit = SortedOffsets(_searchIndex)
-				If SortedOffsets(_searchIndex) < RecordIndex Then RecordIndex = SortedOffsets(_searchIndex)
+            For _searchIndex = 2 To UsedVarCount
+                If UsedVarNumbers(_searchIndex) > RecordLimit Then RecordLimit = UsedVarNumbers(_searchIndex)
+				If UsedVarNumbers(_searchIndex) < RecordIndex Then RecordIndex = UsedVarNumbers(_searchIndex)
 			Next _searchIndex
-			ExportedLimit = RecordLimit - RecordIndex + 1
-			ReDim SortedOffsets(ExportedLimit)
-            For _searchIndex = 1 To ExportedLimit
-                SortedOffsets(_searchIndex) = _searchIndex + RecordIndex - 1
-                OrderIndices(SortedOffsets(_searchIndex)) = ExportHelpers.FindLastFilledRow(SortedOffsets(_searchIndex), WeightIndex)
-                If WarningCount < OrderIndices(SortedOffsets(_searchIndex)) Then WarningCount = OrderIndices(SortedOffsets(_searchIndex))
+			UsedVarCount = RecordLimit - RecordIndex + 1
+			ReDim UsedVarNumbers(UsedVarCount)
+            For _searchIndex = 1 To UsedVarCount
+                UsedVarNumbers(_searchIndex) = _searchIndex + RecordIndex - 1
+                OrderIndices(UsedVarNumbers(_searchIndex)) = ExportHelpers.FindLastFilledRow(UsedVarNumbers(_searchIndex), WeightIndex)
+                If WarningCount < OrderIndices(UsedVarNumbers(_searchIndex)) Then WarningCount = OrderIndices(UsedVarNumbers(_searchIndex))
             Next _searchIndex
 		End If 
         Formula = FormatHelpers.ReplaceText(Formula, StringTable2.GetText(313064), StringTable2.GetText(276859))
@@ -234,13 +234,13 @@ Partial Friend NotInheritable Class ExpressionParser
         For _searchIndex = 65 To 90  '  ' 65=A'ASCII; 90=Z'ASCII
             If _searchIndex <> 69 Then ' Letter 'E' are not checked because is used in number
                 If InStr(Formula, Chr(_searchIndex)) > 0 Then
-                    _errorMessage = ConditionChecker.ConvertStatement(Formula, "", ExportedLimit, SortedOffsets)
+                    _errorMessage = ConditionChecker.ConvertStatement(Formula, "", UsedVarCount, UsedVarNumbers)
                     Return
                 End If
             End If
         Next
         If InStr(Formula, StringTable2.GetText(523016)) > 0 Then
-            _errorMessage = ConditionChecker.ConvertStatement(Formula, "", ExportedLimit, SortedOffsets)
+            _errorMessage = ConditionChecker.ConvertStatement(Formula, "", UsedVarCount, UsedVarNumbers)
             Return
         End If
         Formula = UCase(Formula)
@@ -289,7 +289,7 @@ Partial Friend NotInheritable Class ExpressionParser
                 FirstColumn = Int(MathHelper.ParseIntegerPart(FirstColumnText))
                 ' The first index must be between 1 and ColumnLimit.
                 If FirstColumn <= 0.0# Or FirstColumn > ColumnLimit Then
-                    _errorMessage = ConditionChecker.ConvertStatement(Formula, TokenText, ExportedLimit, SortedOffsets)
+                    _errorMessage = ConditionChecker.ConvertStatement(Formula, TokenText, UsedVarCount, UsedVarNumbers)
                     Exit Sub
                 End If
                 LastColumn = Int(MathHelper.ParseIntegerPart(LastColumnText))
@@ -298,7 +298,7 @@ Partial Friend NotInheritable Class ExpressionParser
                 ' HeaderSize 5.
                 If LastColumn <> 0.0# Then
                     If LastColumn <= 0.0# Or LastColumn > ColumnLimit Then
-                        _errorMessage = ConditionChecker.ConvertStatement(Formula, TokenText, ExportedLimit, SortedOffsets)
+                        _errorMessage = ConditionChecker.ConvertStatement(Formula, TokenText, UsedVarCount, UsedVarNumbers)
                         Exit Sub
                     End If
                     If LastColumn > 0.0# Then
@@ -318,13 +318,13 @@ Partial Friend NotInheritable Class ExpressionParser
                 ReadOperator()
                 If Len(_errorMessage) > 0 Then Exit Sub 'error
             Else
-                _errorMessage = ConditionChecker.ConvertStatement(Formula, TokenText, ExportedLimit, SortedOffsets)
+                _errorMessage = ConditionChecker.ConvertStatement(Formula, TokenText, UsedVarCount, UsedVarNumbers)
                 Exit Sub
             End If
 		Loop 
 		TokenCount = TokenIndex
 		' Several variables with no function or operator between them are rejected.
-		If hasFunction = False And ExportedLimit > 1 Then _errorMessage = StringTable2.GetText(523071) : Exit Sub
+		If hasFunction = False And UsedVarCount > 1 Then _errorMessage = StringTable2.GetText(523071) : Exit Sub
     End Sub
 End Class
 End Namespace

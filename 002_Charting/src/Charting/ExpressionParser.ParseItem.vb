@@ -226,12 +226,12 @@ Namespace Charting
                 errorText = StringTable2.GetText(523501)
                 Exit Sub
             End If
-            ' In this mode only the source column is recorded in SortedOffsets(1), and nothing is
+            ' In this mode only the source column is recorded in UsedVarNumbers(1), and nothing is
             ' written to cells.
             If IsReady Then
-                ExportedLimit = 1
-                ReDim SortedOffsets(ExportedLimit)
-                SortedOffsets(1) = sourceColumn
+                UsedVarCount = 1
+                ReDim UsedVarNumbers(UsedVarCount)
+                UsedVarNumbers(1) = sourceColumn
                 Exit Sub
             End If
             WeightIndex = ExportHelpers.GetLastDataRow()

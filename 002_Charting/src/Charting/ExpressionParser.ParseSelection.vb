@@ -88,11 +88,11 @@ Namespace Charting
                 ' written.
                 If IsReady Then
 
-                    ExportedLimit = SliceIndex
+                    UsedVarCount = SliceIndex
 
-                    ReDim SortedOffsets(ExportedLimit)
-                    For _searchIndex = 1 To ExportedLimit
-                        SortedOffsets(_searchIndex) = ValueBuffer(_searchIndex).VarNo
+                    ReDim UsedVarNumbers(UsedVarCount)
+                    For _searchIndex = 1 To UsedVarCount
+                        UsedVarNumbers(_searchIndex) = ValueBuffer(_searchIndex).VarNo
                     Next _searchIndex
 
                 Else

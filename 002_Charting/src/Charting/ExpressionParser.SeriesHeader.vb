@@ -73,9 +73,9 @@ Partial Friend NotInheritable Class ExpressionParser
 
         ' In this state only the source column numbers are recorded and no data is read.
         If IsReady Then
-            ExportedLimit = SliceIndex : ReDim SortedOffsets(ExportedLimit)
-            For _searchIndex = 1 To ExportedLimit
-                SortedOffsets(_searchIndex) = ValueBuffer(_searchIndex).VarNo
+            UsedVarCount = SliceIndex : ReDim UsedVarNumbers(UsedVarCount)
+            For _searchIndex = 1 To UsedVarCount
+                UsedVarNumbers(_searchIndex) = ValueBuffer(_searchIndex).VarNo
             Next _searchIndex
             Exit Sub
         End If

@@ -145,7 +145,7 @@ Namespace Charting
         ''' Friend, unlike its neighbours, so any code in the assembly can read or overwrite this
         ''' value, not only this class.
         ''' </summary>
-        Friend ExportedLimit As Integer
+        Friend UsedVarCount As Integer
         Private TokenIndex As Integer
         Private ReserveIndex As Integer
         Private OwnerName As String
@@ -182,10 +182,10 @@ Namespace Charting
         Private TaggedObjects() As Object
         Private _currentValue As Object
         ''' <summary>
-        ''' Friend like ExportedLimit, so other types in the assembly can replace this array or
+        ''' Friend like UsedVarCount, so other types in the assembly can replace this array or
         ''' change its elements in place.
         ''' </summary>
-        Friend SortedOffsets() As Integer
+        Friend UsedVarNumbers() As Integer
         Private Weights() As Object
         Private CachedItem As Object
         Private CachedEntry As Object

@@ -688,12 +688,12 @@ Namespace Charting
                     parser = New ExpressionParser()
                     parser.LoadVariables(VarNo, Formula, 0, 0, errorCount, True, IsNewFormula)
                     If errorCount = 0 Then
-                        ' SortedOffsets is cut to ExportedLimit entries before sorting, so only
+                        ' UsedVarNumbers is cut to UsedVarCount entries before sorting, so only
                         ' the filled slots are sorted and stored.
-                        ReDim Preserve parser.SortedOffsets(parser.ExportedLimit)
-                        RankUtilities.SortArray(parser.ExportedLimit, parser.SortedOffsets)
-                        selection.Width = parser.ExportedLimit
-                        selection.WidthList = parser.SortedOffsets
+                        ReDim Preserve parser.UsedVarNumbers(parser.UsedVarCount)
+                        RankUtilities.SortArray(parser.UsedVarCount, parser.UsedVarNumbers)
+                        selection.Width = parser.UsedVarCount
+                        selection.WidthList = parser.UsedVarNumbers
                         selection.Format = ImportSettings.ValueFormat.Valid
                         MarkSelection(HasLabels, selection, False)
                     Else
