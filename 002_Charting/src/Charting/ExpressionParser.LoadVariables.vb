@@ -16,7 +16,7 @@ Namespace Charting
 			Try
 				ScanOffset = columnIndex
 				Formula = expression
-				IsReady = quiet
+				QuietMode = quiet
 				status = 0
 				TokenCapacity = 2000
 				ReDim ValueStack(TokenCapacity)
@@ -39,22 +39,22 @@ Namespace Charting
 				End If
 				If ReportSettings.ParseMode = 1 Then
 					FillCount = 0
-					WeightIndex = 0
+					RowLimit = 0
 					' A 0 for firstRow or lastRow means "from row 1" or "to the last row". For
-					' example, rows 5 to 20 give FillLevel 16.
+					' example, rows 5 to 20 give RangeRowCount 16.
 					If firstRow = 0 Then
-						ThrottleCount = 1
+						StartRow = 1
 					Else
-						ThrottleCount = firstRow
+						StartRow = firstRow
 					End If
 					If lastRow = 0 Then
-						ThrottleWindow = ExportHelpers.GetLastDataRow()
-						FillLevel = ThrottleWindow
+						EndRow = ExportHelpers.GetLastDataRow()
+						RangeRowCount = EndRow
 					Else
-						ThrottleWindow = lastRow
-						FillLevel = ThrottleWindow - ThrottleCount + 1
+						EndRow = lastRow
+						RangeRowCount = EndRow - StartRow + 1
 					End If
-					WeightIndex = ThrottleWindow
+					RowLimit = EndRow
 					FormulaHelpers.ReplaceNamedRanges(Formula, _errorMessage)
 					If Len(_errorMessage) > 0 Then
 						GoTo Failed
@@ -155,10 +155,10 @@ Namespace Charting
 					End If
 					' This form always covers every row and ignores firstRow and lastRow.
 					If InStr(Formula, StringTable2.GetText(521961)) > 0 Then
-						ThrottleCount = 1
-						ThrottleWindow = ExportHelpers.GetLastDataRow()
-						FillLevel = ThrottleWindow
-						WeightIndex = ThrottleWindow
+						StartRow = 1
+						EndRow = ExportHelpers.GetLastDataRow()
+						RangeRowCount = EndRow
+						RowLimit = EndRow
 						ProcessAllRows()
 						If Len(_errorMessage) > 0 Then
 							GoTo Failed
@@ -172,7 +172,7 @@ Namespace Charting
 					End If
 					' Quiet mode stops after validation and normalisation, so no rows are written
 					' and the grid stays unsuspended.
-					If IsReady Then
+					If QuietMode Then
 						Exit Sub
 					End If
 					' Every later exit except the one below ends with ResumeLayout, either at the
@@ -189,10 +189,10 @@ Namespace Charting
 					Next
 					' Any reference to a Kind 1 or 3 variable switches to whole-range evaluation.
 					If GroupCount = 1 Then
-						ThrottleCount = 1
-						ThrottleWindow = ExportHelpers.GetLastDataRow()
-						FillLevel = ThrottleWindow
-						WeightIndex = ThrottleWindow
+						StartRow = 1
+						EndRow = ExportHelpers.GetLastDataRow()
+						RangeRowCount = EndRow
+						RowLimit = EndRow
 						ParseVariableSpec()
 						If Len(_errorMessage) > 0 Then
 							GoTo Failed
@@ -218,11 +218,11 @@ Namespace Charting
 					End If
 					' An empty row range is reported as an error instead of silently writing
 					' nothing.
-					If FillLevel = 0 Then
+					If RangeRowCount = 0 Then
 						_errorMessage = ReportSettings.Messages(524)
 						GoTo Failed
 					End If
-					For TableIndex = ThrottleCount To ThrottleWindow
+					For TableIndex = StartRow To EndRow
 						If UsedVarCount > 0 Then
 							ExportHelpers.ApplyRowValues(TableIndex, UsedVarCount, ExtraValues, TaggedObjects, TableCount)
 							If TableCount > 0 Then
@@ -247,7 +247,7 @@ Namespace Charting
 								' three values.
 								If SectionRecords(TokenIndex).HeaderSize = 0 Then
 									StreamFlags = StreamFlags + 1
-									If TableIndex <= ThrottleWindow Then
+									If TableIndex <= EndRow Then
 										LookupTable(StreamFlags) = TaggedObjects(SectionRecords(TokenIndex).HeaderOffset)
 									Else
 										LookupTable(StreamFlags) = -1.7E+308
@@ -255,7 +255,7 @@ Namespace Charting
 								Else
 									For _searchIndex = SectionRecords(TokenIndex).HeaderOffset To SectionRecords(TokenIndex).HeaderSize
 										StreamFlags = StreamFlags + 1
-										If TableIndex <= ThrottleWindow Then
+										If TableIndex <= EndRow Then
 											LookupTable(StreamFlags) = TaggedObjects(_searchIndex)
 										Else
 											LookupTable(StreamFlags) = -1.7E+308

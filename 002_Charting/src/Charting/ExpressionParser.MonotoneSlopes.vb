@@ -11,7 +11,7 @@ Partial Friend NotInheritable Class ExpressionParser
 
         ' SourceValues and DeferredList are indexed 1 to MaxWidth, so both need at least MaxWidth + 1
         ' entries; index 0 is unused.
-        MaxWidth = FillLevel
+        MaxWidth = RangeRowCount
 
         If MaxWidth < 5 Then
 

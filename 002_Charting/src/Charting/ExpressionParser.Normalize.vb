@@ -201,7 +201,7 @@ Partial Friend NotInheritable Class ExpressionParser
                     ReDim Preserve UsedVarNumbers(InfoCount)
                 End If
                 UsedVarNumbers(UsedVarCount) = ErrorCode
-                OrderIndices(ErrorCode) = ExportHelpers.FindLastFilledRow(ErrorCode, WeightIndex)
+                OrderIndices(ErrorCode) = ExportHelpers.FindLastFilledRow(ErrorCode, RowLimit)
                 ' WarningCount holds the largest last-filled row among the used variables.
                 If WarningCount < OrderIndices(ErrorCode) Then WarningCount = OrderIndices(ErrorCode)
                 ErrorMessage = StringTable2.GetText(498776) & Format(ErrorCode, "")
@@ -224,7 +224,7 @@ Partial Friend NotInheritable Class ExpressionParser
 			ReDim UsedVarNumbers(UsedVarCount)
             For _searchIndex = 1 To UsedVarCount
                 UsedVarNumbers(_searchIndex) = _searchIndex + RecordIndex - 1
-                OrderIndices(UsedVarNumbers(_searchIndex)) = ExportHelpers.FindLastFilledRow(UsedVarNumbers(_searchIndex), WeightIndex)
+                OrderIndices(UsedVarNumbers(_searchIndex)) = ExportHelpers.FindLastFilledRow(UsedVarNumbers(_searchIndex), RowLimit)
                 If WarningCount < OrderIndices(UsedVarNumbers(_searchIndex)) Then WarningCount = OrderIndices(UsedVarNumbers(_searchIndex))
             Next _searchIndex
 		End If 

@@ -228,21 +228,21 @@ Namespace Charting
             End If
             ' In this mode only the source column is recorded in UsedVarNumbers(1), and nothing is
             ' written to cells.
-            If IsReady Then
+            If QuietMode Then
                 UsedVarCount = 1
                 ReDim UsedVarNumbers(UsedVarCount)
                 UsedVarNumbers(1) = sourceColumn
                 Exit Sub
             End If
-            WeightIndex = ExportHelpers.GetLastDataRow()
-            lastRow = ExportHelpers.FindLastFilledRow(sourceColumn, WeightIndex)
+            RowLimit = ExportHelpers.GetLastDataRow()
+            lastRow = ExportHelpers.FindLastFilledRow(sourceColumn, RowLimit)
             If lastRow <= 0 Then
                 Exit Sub
             End If
-            outputRows = ExportHelpers.FindLastFilledRow(targetColumn, WeightIndex)
-            ' FillLevel must be at least the number of non-missing values up to lastRow, or
+            outputRows = ExportHelpers.FindLastFilledRow(targetColumn, RowLimit)
+            ' RangeRowCount must be at least the number of non-missing values up to lastRow, or
             ' values(count) goes out of range.
-            ReDim values(FillLevel)
+            ReDim values(RangeRowCount)
             kind = ExportHelpers.GetVarType(sourceColumn)
             info.VarNo = sourceColumn
             Select Case kind

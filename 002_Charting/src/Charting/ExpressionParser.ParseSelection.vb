@@ -86,7 +86,7 @@ Namespace Charting
 
                 ' In this mode only the column numbers are recorded, and no row is read or
                 ' written.
-                If IsReady Then
+                If QuietMode Then
 
                     UsedVarCount = SliceIndex
 
@@ -104,7 +104,7 @@ Namespace Charting
                     RowCount += 1
                     ReDim Preserve ExtraValues(RowCount)
                     ExtraValues(RowCount) = ValueBuffer(1)
-                    WarningCount = FillLevel
+                    WarningCount = RangeRowCount
 
                     ' Indexed by VarNo, so no column number used here may exceed ColumnLimit.
                     ReDim OrderIndices(ColumnLimit)
@@ -114,7 +114,7 @@ Namespace Charting
                     ' value.
                     For _searchIndex = 1 To RowCount
                         ErrorCode = ExtraValues(_searchIndex).VarNo
-                        OrderIndices(ErrorCode) = ExportHelpers.FindLastFilledRow(ErrorCode, WeightIndex)
+                        OrderIndices(ErrorCode) = ExportHelpers.FindLastFilledRow(ErrorCode, RowLimit)
                         If _searchIndex = 1 Then
                             WarningCount = OrderIndices(ErrorCode)
                         ElseIf OrderIndices(ErrorCode) < WarningCount Then
@@ -125,7 +125,7 @@ Namespace Charting
                     ReDim ObjectItems(TargetCount)
                     ReDim DeferredList(ColumnLimit)
                     PageHeight = SecondaryValues(1).VarNo
-                    For TableIndex = ThrottleCount To ThrottleWindow
+                    For TableIndex = StartRow To EndRow
                         Call ExportHelpers.ApplyRowValues(TableIndex, RowCount, ExtraValues, TaggedObjects, TableCount)
 
                         ' Slot 0 holds the row index, so a NewValue of 0 in the column-reference

@@ -53,7 +53,7 @@ Partial Friend NotInheritable Class ExpressionParser
         ' Starting at 2 leaves the first merged entry out of the row count.
         For _searchIndex = 2 To SliceCount
             ErrorCode = TertiaryValues(_searchIndex).VarNo
-            OrderIndices(ErrorCode) = ExportHelpers.FindLastFilledRow(ErrorCode, WeightIndex)
+            OrderIndices(ErrorCode) = ExportHelpers.FindLastFilledRow(ErrorCode, RowLimit)
             If _searchIndex = 2 Then
                 WarningCount = OrderIndices(ErrorCode)
             Else
@@ -72,7 +72,7 @@ Partial Friend NotInheritable Class ExpressionParser
         For _searchIndex = 1 To SliceCount : TertiaryValues(_searchIndex).InternalType = BRAVATRO.Enums._InternalType.Text : Next _searchIndex
 
         ' In this state only the source column numbers are recorded and no data is read.
-        If IsReady Then
+        If QuietMode Then
             UsedVarCount = SliceIndex : ReDim UsedVarNumbers(UsedVarCount)
             For _searchIndex = 1 To UsedVarCount
                 UsedVarNumbers(_searchIndex) = ValueBuffer(_searchIndex).VarNo
@@ -175,7 +175,7 @@ Partial Friend NotInheritable Class ExpressionParser
         ReDim OrderIndices(ColumnLimit)
         For _searchIndex = 1 To SliceIndex
             ErrorCode = ValueBuffer(_searchIndex).VarNo
-            OrderIndices(ErrorCode) = ExportHelpers.FindLastFilledRow(ErrorCode, WeightIndex)
+            OrderIndices(ErrorCode) = ExportHelpers.FindLastFilledRow(ErrorCode, RowLimit)
             If _searchIndex = 1 Then
                 WarningCount = OrderIndices(ErrorCode)
             Else

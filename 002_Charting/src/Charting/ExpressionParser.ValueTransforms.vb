@@ -124,11 +124,11 @@ Partial Friend NotInheritable Class ExpressionParser
                 End Select
 
                 ' The arrays are 1-based and index 0 is unused.
-                ReDim DeferredList(FillLevel)
-                ReDim SourceValues(FillLevel)
+                ReDim DeferredList(RangeRowCount)
+                ReDim SourceValues(RangeRowCount)
 
                 ExportHelpers.FillValueInfo(ExtraValues(1))
-                For TableIndex = 1 To FillLevel
+                For TableIndex = 1 To RangeRowCount
                     ExportHelpers.ApplyRowValues(TableIndex, 1, ExtraValues, TaggedObjects, TableCount)
                     SourceValues(TableIndex) = TaggedObjects(ExtraValues(1).VarNo)
                 Next
@@ -148,13 +148,13 @@ Partial Friend NotInheritable Class ExpressionParser
                 End Select
 
                 ' Rows after the last filled result row are written back as missing.
-                Dim j As Integer = ExportHelpers.FindLastFilledRow(ExtraValues(1).VarNo, FillLevel)
+                Dim j As Integer = ExportHelpers.FindLastFilledRow(ExtraValues(1).VarNo, RangeRowCount)
 
                 ExtraValues(1).VarNo = AlignmentPadding
 
                 ExportHelpers.FillValueInfo(ExtraValues(1))
 
-                For TableIndex = 1 To FillLevel
+                For TableIndex = 1 To RangeRowCount
                     'Write back file content 
                     If TableIndex <= j Then
                         TaggedObjects(AlignmentPadding) = DeferredList(TableIndex)
@@ -184,7 +184,7 @@ Partial Friend NotInheritable Class ExpressionParser
         LagLength = CInt(MathHelper.ParseIntegerPart(ResourceName))
 
         ' The shift must leave at least one row of data.
-        If LagLength > FillLevel - 1 Then
+        If LagLength > RangeRowCount - 1 Then
             _errorMessage = ReportSettings.Messages(547)
             Return
         End If
@@ -195,7 +195,7 @@ Partial Friend NotInheritable Class ExpressionParser
 
         Next TableIndex
 
-        For TableIndex = LagLength + 1 To FillLevel
+        For TableIndex = LagLength + 1 To RangeRowCount
             ' With a lag of 2, row 3 takes row 1 and rows 1 and 2 are missing.
             DeferredList(TableIndex) = SourceValues(TableIndex - LagLength)
         Next TableIndex
@@ -205,18 +205,18 @@ Partial Friend NotInheritable Class ExpressionParser
     Private Sub ShiftValuesBackward() 'LEAD_
         LagLength = CInt(MathHelper.ParseIntegerPart(ResourceName))
 
-        If LagLength > FillLevel - 1 Then
+        If LagLength > RangeRowCount - 1 Then
             _errorMessage = ReportSettings.Messages(547)
             Return
         End If
 
-        For TableIndex = FillLevel - LagLength + 1 To FillLevel
+        For TableIndex = RangeRowCount - LagLength + 1 To RangeRowCount
             'Store an empty value for the last LagLength rows
             DeferredList(TableIndex) = -1.7E+308
 
         Next TableIndex
 
-        For TableIndex = 1 To FillLevel - LagLength
+        For TableIndex = 1 To RangeRowCount - LagLength
             ' With a lead of 2 over 5 rows, row 1 takes row 3 and rows 4 and 5 are missing.
             DeferredList(TableIndex) = SourceValues(TableIndex + LagLength)
         Next TableIndex
@@ -226,7 +226,7 @@ Partial Friend NotInheritable Class ExpressionParser
     Private Sub ComputeWindowAverage()
         LagLength = CInt(MathHelper.ParseIntegerPart(ResourceName))
 
-        If LagLength > FillLevel - 1 Then
+        If LagLength > RangeRowCount - 1 Then
             _errorMessage = ReportSettings.Messages(547)
             Return
         End If
@@ -239,7 +239,7 @@ Partial Friend NotInheritable Class ExpressionParser
         ' The window holds the LagLength rows ending at TableIndex. Starting at LagLength
         ' overwrites that row's marker, so only the first LagLength - 1 rows stay missing. With a
         ' window of 3, row 3 is the mean of rows 1 to 3, or of rows 1 and 3 if row 2 is missing.
-        For TableIndex = LagLength To FillLevel
+        For TableIndex = LagLength To RangeRowCount
             Density = 0
             BatchSize = 0
             For _searchIndex = 1 To LagLength
@@ -261,12 +261,12 @@ Partial Friend NotInheritable Class ExpressionParser
     End Sub
 
     Private Sub CompactValidValues()
-        RankUtilities.SortValues(ExtraValues(1).DataType, FillLevel, SourceValues)
+        RankUtilities.SortValues(ExtraValues(1).DataType, RangeRowCount, SourceValues)
 
         ColorDepth = 0 'Number of valid values in reconstructed variable.
 
         'Loop an original variable to find missing value:
-        For TableIndex = 1 To FillLevel
+        For TableIndex = 1 To RangeRowCount
             _isMissing = False
 
             Select Case VarType(SourceValues(TableIndex))
@@ -296,21 +296,21 @@ Partial Friend NotInheritable Class ExpressionParser
         Next TableIndex
 
         'In the rest fields there are the remainings of original data vector:
-        For TableIndex = ColorDepth + 1 To FillLevel
+        For TableIndex = ColorDepth + 1 To RangeRowCount
             DeferredList(TableIndex) = -1.7E+308
         Next TableIndex
     End Sub
 
     ' The rank, normal-score and standardizing transforms. Like the other program transforms they
-    ' read the variable from SourceValues(1..FillLevel) and write the result to DeferredList; a missing
+    ' read the variable from SourceValues(1..RangeRowCount) and write the result to DeferredList; a missing
     ' value (-1.7E+308, text or empty) stays missing and is left out of the ranks and the moments.
 
     ''' <summary>Reads the valid numbers of SourceValues: their values and rows, 1-based.</summary>
     Private Function CollectValidNumbers(ByRef values() As Double, ByRef rows() As Integer) As Integer
         Dim n As Integer = 0
-        ReDim values(FillLevel)
-        ReDim rows(FillLevel)
-        For row As Integer = 1 To FillLevel
+        ReDim values(RangeRowCount)
+        ReDim rows(RangeRowCount)
+        For row As Integer = 1 To RangeRowCount
             DeferredList(row) = -1.7E+308
             Select Case VarType(SourceValues(row))
                 Case VariantType.Short, VariantType.Integer, VariantType.Long, _

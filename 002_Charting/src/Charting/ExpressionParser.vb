@@ -7,7 +7,7 @@ Namespace Charting
         ''' initializer. Each starts at its Visual Basic default: False, 0, 0.0, or Nothing for
         ''' strings and objects.
         ''' </summary>
-        Private IsReady As Boolean
+        Private QuietMode As Boolean
         Private RetryLimit As Integer
         Private TitleText As String
         Private MaxItems As Integer
@@ -154,11 +154,11 @@ Namespace Charting
         Private GroupIndex As Integer
         Private FormulaAsTyped As String
         Private ThrottleLimit As Integer
-        Private ThrottleCount As Integer
-        Private ThrottleWindow As Integer
+        Private StartRow As Integer
+        Private EndRow As Integer
         Private ThrottleOffset As Integer
-        Private WeightIndex As Integer
-        Private FillLevel As Integer
+        Private RowLimit As Integer
+        Private RangeRowCount As Integer
         Private FillCount As Integer
         ''' <summary>
         ''' This is a separate field from ErrorMessage above, despite the similar name.
