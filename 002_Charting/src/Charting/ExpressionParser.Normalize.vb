@@ -185,47 +185,47 @@ Partial Friend NotInheritable Class ExpressionParser
 			Loop Until FormulaPos >= ItemIndex
 		End If 
 		UsedVarCount = 0
-		InfoCount = 1
-        ReDim OrderIndices(ColumnLimit)
-		ReDim UsedVarNumbers(InfoCount)
-		WarningCount = 0
+		UsedVarCapacity = 1
+        ReDim LastFilledRows(ColumnLimit)
+		ReDim UsedVarNumbers(UsedVarCapacity)
+		FilledRowCount = 0
         For _searchIndex = 1 To ColumnLimit
-            ErrorCode = ReportSettings.VariableOrder(_searchIndex)
-            If InStr(Formula, ReportSettings.VariableNames(ErrorCode)) > 0 Then 'Variable used is ErrorCode
+            VarNumber = ReportSettings.VariableOrder(_searchIndex)
+            If InStr(Formula, ReportSettings.VariableNames(VarNumber)) > 0 Then 'Variable used is VarNumber
 
                 UsedVarCount = UsedVarCount + 1
                 ' UsedVarNumbers grows in steps of 10 and is 1-based, with UsedVarCount as its
                 ' count.
-                If UsedVarCount > InfoCount Then
-                    InfoCount = InfoCount + 10
-                    ReDim Preserve UsedVarNumbers(InfoCount)
+                If UsedVarCount > UsedVarCapacity Then
+                    UsedVarCapacity = UsedVarCapacity + 10
+                    ReDim Preserve UsedVarNumbers(UsedVarCapacity)
                 End If
-                UsedVarNumbers(UsedVarCount) = ErrorCode
-                OrderIndices(ErrorCode) = ExportHelpers.FindLastFilledRow(ErrorCode, RowLimit)
-                ' WarningCount holds the largest last-filled row among the used variables.
-                If WarningCount < OrderIndices(ErrorCode) Then WarningCount = OrderIndices(ErrorCode)
-                ErrorMessage = StringTable2.GetText(498776) & Format(ErrorCode, "")
+                UsedVarNumbers(UsedVarCount) = VarNumber
+                LastFilledRows(VarNumber) = ExportHelpers.FindLastFilledRow(VarNumber, RowLimit)
+                ' FilledRowCount holds the largest last-filled row among the used variables.
+                If FilledRowCount < LastFilledRows(VarNumber) Then FilledRowCount = LastFilledRows(VarNumber)
+                ColumnRefText = StringTable2.GetText(498776) & Format(VarNumber, "")
                 ' Names are replaced in VariableOrder sequence. A name containing another name
                 ' must come earlier, or the shorter replacement would split it.
-                Formula = Replace(Formula, ReportSettings.VariableNames(ErrorCode), ErrorMessage)
+                Formula = Replace(Formula, ReportSettings.VariableNames(VarNumber), ColumnRefText)
 			End If 
 		Next _searchIndex
 		' With the range marker, every variable between the lowest and highest used one counts as
 		' used. Example: used 7 and 3 give UsedVarCount 5 and offsets 3,4,5,6,7.
 		If InStr(Formula, StringTable2.GetText(522991)) > 0 Then
-			RecordLimit = UsedVarNumbers(1)
-			RecordIndex = RecordLimit
-			WarningCount = 0
+			HighestUsedVar = UsedVarNumbers(1)
+			LowestUsedVar = HighestUsedVar
+			FilledRowCount = 0
             For _searchIndex = 2 To UsedVarCount
-                If UsedVarNumbers(_searchIndex) > RecordLimit Then RecordLimit = UsedVarNumbers(_searchIndex)
-				If UsedVarNumbers(_searchIndex) < RecordIndex Then RecordIndex = UsedVarNumbers(_searchIndex)
+                If UsedVarNumbers(_searchIndex) > HighestUsedVar Then HighestUsedVar = UsedVarNumbers(_searchIndex)
+				If UsedVarNumbers(_searchIndex) < LowestUsedVar Then LowestUsedVar = UsedVarNumbers(_searchIndex)
 			Next _searchIndex
-			UsedVarCount = RecordLimit - RecordIndex + 1
+			UsedVarCount = HighestUsedVar - LowestUsedVar + 1
 			ReDim UsedVarNumbers(UsedVarCount)
             For _searchIndex = 1 To UsedVarCount
-                UsedVarNumbers(_searchIndex) = _searchIndex + RecordIndex - 1
-                OrderIndices(UsedVarNumbers(_searchIndex)) = ExportHelpers.FindLastFilledRow(UsedVarNumbers(_searchIndex), RowLimit)
-                If WarningCount < OrderIndices(UsedVarNumbers(_searchIndex)) Then WarningCount = OrderIndices(UsedVarNumbers(_searchIndex))
+                UsedVarNumbers(_searchIndex) = _searchIndex + LowestUsedVar - 1
+                LastFilledRows(UsedVarNumbers(_searchIndex)) = ExportHelpers.FindLastFilledRow(UsedVarNumbers(_searchIndex), RowLimit)
+                If FilledRowCount < LastFilledRows(UsedVarNumbers(_searchIndex)) Then FilledRowCount = LastFilledRows(UsedVarNumbers(_searchIndex))
             Next _searchIndex
 		End If 
         Formula = FormatHelpers.ReplaceText(Formula, StringTable2.GetText(313064), StringTable2.GetText(276859))

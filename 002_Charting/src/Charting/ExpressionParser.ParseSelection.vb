@@ -104,21 +104,21 @@ Namespace Charting
                     RowCount += 1
                     ReDim Preserve ExtraValues(RowCount)
                     ExtraValues(RowCount) = ValueBuffer(1)
-                    WarningCount = RangeRowCount
+                    FilledRowCount = RangeRowCount
 
                     ' Indexed by VarNo, so no column number used here may exceed ColumnLimit.
-                    ReDim OrderIndices(ColumnLimit)
+                    ReDim LastFilledRows(ColumnLimit)
 
-                    ' WarningCount becomes the smallest last-filled row across all listed columns.
+                    ' FilledRowCount becomes the smallest last-filled row across all listed columns.
                     ' Rows past it count as missing, so a shorter column never yields a stale
                     ' value.
                     For _searchIndex = 1 To RowCount
-                        ErrorCode = ExtraValues(_searchIndex).VarNo
-                        OrderIndices(ErrorCode) = ExportHelpers.FindLastFilledRow(ErrorCode, RowLimit)
+                        VarNumber = ExtraValues(_searchIndex).VarNo
+                        LastFilledRows(VarNumber) = ExportHelpers.FindLastFilledRow(VarNumber, RowLimit)
                         If _searchIndex = 1 Then
-                            WarningCount = OrderIndices(ErrorCode)
-                        ElseIf OrderIndices(ErrorCode) < WarningCount Then
-                            WarningCount = OrderIndices(ErrorCode)
+                            FilledRowCount = LastFilledRows(VarNumber)
+                        ElseIf LastFilledRows(VarNumber) < FilledRowCount Then
+                            FilledRowCount = LastFilledRows(VarNumber)
                         End If
                     Next _searchIndex
 
@@ -135,7 +135,7 @@ Namespace Charting
                             DeferredList(ExtraValues(PageWidth).VarNo) = TaggedObjects(ExtraValues(PageWidth).VarNo)
                             ' -1.7E+308 is the missing-value marker used by every later
                             ' comparison.
-                            If TableIndex > WarningCount Or ExtraValues(PageWidth).IsMissing Then DeferredList(ExtraValues(PageWidth).VarNo) = -1.7E+308
+                            If TableIndex > FilledRowCount Or ExtraValues(PageWidth).IsMissing Then DeferredList(ExtraValues(PageWidth).VarNo) = -1.7E+308
                         Next PageWidth
                         BottomMargin = ValueBuffer(1).VarNo
                         DefaultValue = DeferredList(BottomMargin)

@@ -49,21 +49,21 @@ Partial Friend NotInheritable Class ExpressionParser
         FormulaHelpers.MergeVarNumbers(SliceCount, TargetCount, SecondaryValues, TertiaryValues)
         FormulaHelpers.MergeVarNumbers(SliceCount, SliceIndex, ValueBuffer, TertiaryValues)
 
-        ReDim OrderIndices(ColumnLimit)
+        ReDim LastFilledRows(ColumnLimit)
         ' Starting at 2 leaves the first merged entry out of the row count.
         For _searchIndex = 2 To SliceCount
-            ErrorCode = TertiaryValues(_searchIndex).VarNo
-            OrderIndices(ErrorCode) = ExportHelpers.FindLastFilledRow(ErrorCode, RowLimit)
+            VarNumber = TertiaryValues(_searchIndex).VarNo
+            LastFilledRows(VarNumber) = ExportHelpers.FindLastFilledRow(VarNumber, RowLimit)
             If _searchIndex = 2 Then
-                WarningCount = OrderIndices(ErrorCode)
+                FilledRowCount = LastFilledRows(VarNumber)
             Else
-                If OrderIndices(ErrorCode) > WarningCount Then WarningCount = OrderIndices(ErrorCode)
+                If LastFilledRows(VarNumber) > FilledRowCount Then FilledRowCount = LastFilledRows(VarNumber)
             End If
         Next _searchIndex
-        If WarningCount < 1 Then _errorMessage = ReportSettings.Messages(464) : Exit Sub
+        If FilledRowCount < 1 Then _errorMessage = ReportSettings.Messages(464) : Exit Sub
         ' The output length is rows times source columns, e.g. 500 × 3 = 1500, computed in Single
         ' so it is checked before the CInt below.
-        Bias = CSng(WarningCount) * CSng(SliceIndex)
+        Bias = CSng(FilledRowCount) * CSng(SliceIndex)
         If Bias > 32000 Then _errorMessage = ReportSettings.Messages(465) : Exit Sub
 
         'READ Data INTO 2-DIMENSIONAL ARRAY xxx(iobs,ivar)
@@ -80,13 +80,13 @@ Partial Friend NotInheritable Class ExpressionParser
             Exit Sub
         End If
 
-        For TableIndex = 1 To WarningCount
+        For TableIndex = 1 To FilledRowCount
             ExportHelpers.ApplyRowValues(TableIndex, SliceCount, TertiaryValues, TaggedObjects, TableCount)
             For LineCount = 1 To SliceIndex
                 If GroupIndex = 1 Then
-                    ' Column-major order: each source column fills a block of WarningCount rows,
+                    ' Column-major order: each source column fills a block of FilledRowCount rows,
                     ' e.g. 4 rows, column 2, row 3 goes to 7.
-                    ObjectItems(TableIndex + (LineCount - 1) * WarningCount) = TaggedObjects(ValueBuffer(LineCount).VarNo)
+                    ObjectItems(TableIndex + (LineCount - 1) * FilledRowCount) = TaggedObjects(ValueBuffer(LineCount).VarNo)
                 Else
                     ItemCount = ItemCount + 1
                     ObjectItems(ItemCount) = TaggedObjects(ValueBuffer(LineCount).VarNo)
@@ -101,7 +101,7 @@ Partial Friend NotInheritable Class ExpressionParser
             If GroupIndex = 1 Then
                 ' ScanIndex cycles within a block and ScanCount counts blocks, e.g. block length 3
                 ' gives 1,2,3,1,2,3 and 1,1,1,2,2,2.
-                If ScanIndex > WarningCount Then ScanIndex = 1 : ScanCount = 1 + ScanCount
+                If ScanIndex > FilledRowCount Then ScanIndex = 1 : ScanCount = 1 + ScanCount
             Else
                 If ScanIndex > SliceIndex Then ScanIndex = 1 : ScanCount = 1 + ScanCount
             End If
@@ -172,14 +172,14 @@ Partial Friend NotInheritable Class ExpressionParser
         ' The target must be a single name.
         If SliceIndex > 1 Then _errorMessage = ReportSettings.Messages(500) : Exit Sub 'New var list contains more than 1 name
 
-        ReDim OrderIndices(ColumnLimit)
+        ReDim LastFilledRows(ColumnLimit)
         For _searchIndex = 1 To SliceIndex
-            ErrorCode = ValueBuffer(_searchIndex).VarNo
-            OrderIndices(ErrorCode) = ExportHelpers.FindLastFilledRow(ErrorCode, RowLimit)
+            VarNumber = ValueBuffer(_searchIndex).VarNo
+            LastFilledRows(VarNumber) = ExportHelpers.FindLastFilledRow(VarNumber, RowLimit)
             If _searchIndex = 1 Then
-                WarningCount = OrderIndices(ErrorCode)
+                FilledRowCount = LastFilledRows(VarNumber)
             Else
-                If OrderIndices(ErrorCode) < WarningCount Then WarningCount = OrderIndices(ErrorCode)
+                If LastFilledRows(VarNumber) < FilledRowCount Then FilledRowCount = LastFilledRows(VarNumber)
             End If
         Next _searchIndex
 
@@ -187,13 +187,13 @@ Partial Friend NotInheritable Class ExpressionParser
         ValueBuffer(1).InternalType = BRAVATRO.Enums._InternalType.Text
         ReDim TertiaryValues(ColumnLimit)
         SliceCount = 0
-        ReDim ObjectItems(WarningCount)
+        ReDim ObjectItems(FilledRowCount)
         LineCount = ValueBuffer(1).VarNo
         ScanCount = 0 : ScanIndex = 0
 
         ' ScanCount counts blocks of ChunkCount rows; with ChunkCount 3 and 7 rows it ends at 3,
         ' and FillMissingRows loops that many times.
-        For TableIndex = 1 To WarningCount
+        For TableIndex = 1 To FilledRowCount
             ScanIndex = ScanIndex + 1
             If ScanIndex = 1 Then
                 ScanCount = ScanCount + 1
@@ -204,7 +204,7 @@ Partial Friend NotInheritable Class ExpressionParser
             ObjectItems(TableIndex) = TaggedObjects(LineCount)
         Next TableIndex
 
-        ' Both fills read ObjectItems, WarningCount, ChunkCount and ScanCount as set above.
+        ' Both fills read ObjectItems, FilledRowCount, ChunkCount and ScanCount as set above.
         If GroupIndex = 1 Then FillBlockGrid() Else FillMissingRows()
     End Sub
     Private Sub FillMissingRows()
@@ -214,7 +214,7 @@ Partial Friend NotInheritable Class ExpressionParser
         For TableIndex = 1 To ScanCount
             For ItemCount = 1 To ChunkCount
                 PaddingBottom = PaddingBottom + 1
-                If PaddingBottom <= WarningCount Then
+                If PaddingBottom <= FilledRowCount Then
                     TaggedObjects(SecondaryValues(1).VarNo) = ObjectItems(PaddingBottom)
                 Else
                     ' Positions past the last data row get -1.7E+308, padding the final block to

@@ -26,10 +26,10 @@ Partial Friend NotInheritable Class ExpressionParser
 
         ScanCount = 0
 
-        ' ScanCount becomes the ceiling of WarningCount / ChunkCount, e.g. 10 values in 3 chunks
-        ' gives 4 rows. ChunkCount must be positive whenever WarningCount is above zero, or this
+        ' ScanCount becomes the ceiling of FilledRowCount / ChunkCount, e.g. 10 values in 3 chunks
+        ' gives 4 rows. ChunkCount must be positive whenever FilledRowCount is above zero, or this
         ' loop never ends.
-        While ScanCount * ChunkCount < WarningCount
+        While ScanCount * ChunkCount < FilledRowCount
             ScanCount += 1
         End While
         ItemCount = 0
@@ -39,10 +39,10 @@ Partial Friend NotInheritable Class ExpressionParser
             For ItemCount = 1 To ChunkCount
 
                 ' Values are laid out column by column: with 4 rows, item 2 of row 1 is value 5.
-                ' Slots past WarningCount are filled with the missing marker.
+                ' Slots past FilledRowCount are filled with the missing marker.
                 PaddingRight = TableIndex + (ItemCount - 1) * ScanCount
 
-                If PaddingRight <= WarningCount Then
+                If PaddingRight <= FilledRowCount Then
                     TaggedObjects(SecondaryValues(1).VarNo) = ObjectItems(PaddingRight)
                 Else
                     TaggedObjects(SecondaryValues(1).VarNo) = -1.7E+308    'missing

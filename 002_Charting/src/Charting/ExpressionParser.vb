@@ -98,16 +98,12 @@ Namespace Charting
         Private LastColumnText As String
         Private FirstColumnText As String
         Private RangeMarkCount As Integer
-        Private RecordIndex As Integer
-        Private RecordLimit As Integer
-        ''' <summary>
-        ''' This field and _errorMessage below are two separate fields, so writing one leaves the
-        ''' other unchanged.
-        ''' </summary>
-        Private ErrorMessage As String
-        Private ErrorCode As Integer
-        Private WarningCount As Integer
-        Private InfoCount As Integer
+        Private LowestUsedVar As Integer
+        Private HighestUsedVar As Integer
+        Private ColumnRefText As String
+        Private VarNumber As Integer
+        Private FilledRowCount As Integer
+        Private UsedVarCapacity As Integer
         Private CounterValue As Integer
         Private NextChar As String
         Private TokenText As String
@@ -160,9 +156,6 @@ Namespace Charting
         Private RowLimit As Integer
         Private RangeRowCount As Integer
         Private FillCount As Integer
-        ''' <summary>
-        ''' This is a separate field from ErrorMessage above, despite the similar name.
-        ''' </summary>
         Private _errorMessage As String
         Private ColumnLimit As Integer
         Private TokenCapacity As Integer
@@ -178,7 +171,7 @@ Namespace Charting
         Private ExtraValues() As ValueModule.ValueType
         Private ObjectItems() As Object
         Private IndexList() As Integer
-        Private OrderIndices() As Integer
+        Private LastFilledRows() As Integer
         Private TaggedObjects() As Object
         Private _currentValue As Object
         ''' <summary>
