@@ -93,11 +93,11 @@ Public Class ReportBuilder12Tests
         SetField(gb, "Defaults", New Integer() {10, 5, 5})
         SetField(gb, "_activeRowCount", 1)
         SetField(gb, "ExtraRows", 1)
-        SetField(gb, "_minCost", 1.0E+30)
+        SetField(gb, "_minRemoveF", 1.0E+30)
         SetField(gb, "_factors", New StatisticalTypes.FactorType(2) {})
         RunStep(gb, "EvaluateSection")
-        Assert.Equal(8.0, CDbl(GetField(gb, "_utilization")), 9)
+        Assert.Equal(8.0, CDbl(GetField(gb, "_fRatio")), 9)
         Assert.Equal(0.5, CDbl(GetField(gb, "_finalRatio")), 9)
-        Assert.Equal(8.0, CDbl(GetField(gb, "_minCost")), 9)
+        Assert.Equal(8.0, CDbl(GetField(gb, "_minRemoveF")), 9)
     End Sub
 End Class

@@ -4,11 +4,11 @@ Partial Friend NotInheritable Class GridBuilder
     ''' <summary>
     ''' The figures for entered variable _rowIndex (VisitState 1), the counterpart of the loop over
     ''' variables not entered in RunDesignCheck. After the sweep its diagonal cells hold reciprocals,
-    ''' so the step ratio is Values / Weights2. Sets _remainingFraction, _utilization (the F ratio
+    ''' so the step ratio is Values / Weights2. Sets _remainingFraction, _fRatio (the F ratio
     ''' to remove, with one more residual degree of freedom than the ratio to enter),
-    ''' _momentResult (its tail probability) and _overloadRatio, and keeps the variable with the
-    ''' smallest ratio in _minCost / _bestIndex, its figures in _shearResult, _momentRatio and
-    ''' _axialResult (printed on the next summary line when it is removed).
+    ''' _fProbability (its tail probability) and _explainedShare, and keeps the variable with the
+    ''' smallest ratio in _minRemoveF / _removeVarNo, its figures in _removeFraction, _removeF and
+    ''' _removeFProbability (printed on the next summary line when it is removed).
     ''' </summary>
     Private Sub EvaluateSection()
 
@@ -31,32 +31,32 @@ Partial Friend NotInheritable Class GridBuilder
 
         _remainingFraction = 1.0# - _stepRatio
 
-        _momentDemand = _remainingFraction * (Defaults(0) - _activeRowCount - ExtraRows)
-        If _momentDemand < 0.0# Then _momentDemand = 0.0#
-        _sectionCapacity = _stepRatio * _activeRowCount
+        _fNumerator = _remainingFraction * (Defaults(0) - _activeRowCount - ExtraRows)
+        If _fNumerator < 0.0# Then _fNumerator = 0.0#
+        _fDenominator = _stepRatio * _activeRowCount
 
         ' The swept cell is the reciprocal of the variable's remaining part, so the share of the
         ' total explained by the other entered variables is 1 - 1 / (limit * cell).
-        _overloadRatio = 0.0#
+        _explainedShare = 0.0#
         If _limitValues(_rowIndex) > ReportSettings.Tolerance AndAlso Values(_rowIndex2, _columnIndex) > ReportSettings.Tolerance Then
-            _overloadRatio = 1.0# - 1.0# / (_limitValues(_rowIndex) * Values(_rowIndex2, _columnIndex))
-            If _overloadRatio < 0.0# Then _overloadRatio = 0.0#
+            _explainedShare = 1.0# - 1.0# / (_limitValues(_rowIndex) * Values(_rowIndex2, _columnIndex))
+            If _explainedShare < 0.0# Then _explainedShare = 0.0#
         End If
 
-        If _sectionCapacity >= ReportSettings.Tolerance Then
-            _utilization = _momentDemand / _sectionCapacity
-            _momentResult = 1 - MathHelper2.FProbability(_utilization, _activeRowCount, Defaults(0) - _activeRowCount - ExtraRows)
+        If _fDenominator >= ReportSettings.Tolerance Then
+            _fRatio = _fNumerator / _fDenominator
+            _fProbability = 1 - MathHelper2.FProbability(_fRatio, _activeRowCount, Defaults(0) - _activeRowCount - ExtraRows)
         Else
-            _utilization = 999.0#
-            _momentResult = 0.0#
+            _fRatio = 999.0#
+            _fProbability = 0.0#
         End If
 
-        If _utilization < _minCost Then
-            _minCost = _utilization
-            _bestIndex = _factors(_rowIndex).Var.VarNo
-            _shearResult = _remainingFraction
-            _momentRatio = _utilization
-            _axialResult = _momentResult
+        If _fRatio < _minRemoveF Then
+            _minRemoveF = _fRatio
+            _removeVarNo = _factors(_rowIndex).Var.VarNo
+            _removeFraction = _remainingFraction
+            _removeF = _fRatio
+            _removeFProbability = _fProbability
         End If
 
     End Sub

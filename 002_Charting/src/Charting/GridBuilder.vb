@@ -6,20 +6,20 @@ Partial Friend NotInheritable Class GridBuilder
 
     Private StartIndex As Integer 'k
     Private _passCount As Integer 'k1
-    Private _bestRatio As Double 'rbb
-    Private _bestVarNo As Integer 'lrolold
-    Private _bestIndex As Integer 'lrolrold
+    Private _enterPLimit As Double 'rbb
+    Private _enterVarNo As Integer 'lrolold
+    Private _removeVarNo As Integer 'lrolrold
     Private _stepRatio As Double 'roundvalue
     Private Values(,) As Double 'tabval
     Private _limitValues() As Double 'ros
     Private Weights2(,) As Double 'thetaval
     Private DoubleSpacing As Integer 'numdecimals
-    Private _utilization As Double 'ratio
-    Private _sectionCapacity As Double 'subtotts
-    Private _momentRatio As Double 'ylrolold
+    Private _fRatio As Double 'ratio
+    Private _fDenominator As Double 'subtotts
+    Private _removeF As Double 'ylrolold
     Private _errorMessage As String 'errormessage
-    Private _bestUtilization As Double 'y
-    Private _momentDemand As Double 'newmax
+    Private _enterF As Double 'y
+    Private _fNumerator As Double 'newmax
     Private PageType As PlotData.HeType 'hed
     Private _rowIndex As Integer 'i
     Private _columnIndex As Integer 'rj
@@ -28,8 +28,8 @@ Partial Friend NotInheritable Class GridBuilder
     Private PivotIndex As Integer 'kch
     Private _finalRatio As Double
     Private _rowCount2 As Integer 'linectr
-    Private _maxUtilization As Double 'oldt
-    Private _minCost As Double 'newt
+    Private _maxEnterF As Double 'oldt
+    Private _minRemoveF As Double 'newt
     Private _sectionCount As Integer 'ksav
     Private Defaults() As Integer 'itmct
     Private ExtraRows As Integer 'slen
@@ -37,13 +37,13 @@ Partial Friend NotInheritable Class GridBuilder
     Private _stageIndex As Integer 'cnrt
     Private _columnTotal As Integer 'nvt
     Private _sectionOutputs() As Object
-    Private _momentResult As Double 'feaslty
-    Private _axialResult As Double 'ylr
-    Private _deflectionResult As Double 'tottslty
+    Private _fProbability As Double 'feaslty
+    Private _removeFProbability As Double 'ylr
+    Private _enterFProbability As Double 'tottslty
     Private _remainingFraction As Double
-    Private _shearResult As Double 'roundedret
-    Private _bestFraction As Double 'rolr
-    Private _overloadRatio As Double 'rol
+    Private _removeFraction As Double 'roundedret
+    Private _enterFraction As Double 'rolr
+    Private _explainedShare As Double 'rol
     Private SectionTitles() As String 'soltxt
     Private Rulers() As PlotData.RulerType 'rulertype
     Private PageCounter As Integer 'numst
@@ -89,10 +89,10 @@ Partial Friend NotInheritable Class GridBuilder
             ReportSettings.LayoutSettings.ReportStyle = _sectionCount + 8
         End If
 
-        _bestVarNo = 0
-        _bestIndex = 0
-        _maxUtilization = 0
-        _minCost = 1.0E+30
+        _enterVarNo = 0
+        _removeVarNo = 0
+        _maxEnterF = 0
+        _minRemoveF = 1.0E+30
 
         ExtraRows = 0
 
@@ -121,7 +121,7 @@ Partial Friend NotInheritable Class GridBuilder
                         End If
 
                         _rowCount2 = _rowCount2 + 1
-                        ReportPrinter.WriteRecord(SectionTitles(23), 0, RowNames(_rowIndex), 0, FormatHelpers.FormatNumber(_remainingFraction * 100, StringTable2.GetText(804256)), DoubleSpacing, FormatHelpers.FormatNumber(_utilization, StringTable2.GetText(804256)), DoubleSpacing, FormatHelpers.FormatNumber(_momentResult, StringTable2.GetText(802553)), DoubleSpacing, FormatHelpers.FormatNumber(_overloadRatio, StringTable2.GetText(802553)), DoubleSpacing, PageType)
+                        ReportPrinter.WriteRecord(SectionTitles(23), 0, RowNames(_rowIndex), 0, FormatHelpers.FormatNumber(_remainingFraction * 100, StringTable2.GetText(804256)), DoubleSpacing, FormatHelpers.FormatNumber(_fRatio, StringTable2.GetText(804256)), DoubleSpacing, FormatHelpers.FormatNumber(_fProbability, StringTable2.GetText(802553)), DoubleSpacing, FormatHelpers.FormatNumber(_explainedShare, StringTable2.GetText(802553)), DoubleSpacing, PageType)
 
                         ' After MaxCount rows the counter and flag are reset, so the header is
                         ' printed again before the next row.
@@ -171,49 +171,49 @@ Partial Friend NotInheritable Class GridBuilder
                 ' The multiplier is the residual degrees of freedom, and it uses ExtraRows from
                 ' the counting loop above. If the fraction or the degrees of freedom are negative,
                 ' the result is clamped to 0 below.
-                _momentDemand = _remainingFraction * (Defaults(0) - _activeRowCount - ExtraRows - 1)
+                _fNumerator = _remainingFraction * (Defaults(0) - _activeRowCount - ExtraRows - 1)
 
-                If _momentDemand < 0.0! Then _momentDemand = 0.0!
-                _sectionCapacity = _stepRatio * _activeRowCount
+                If _fNumerator < 0.0! Then _fNumerator = 0.0!
+                _fDenominator = _stepRatio * _activeRowCount
 
-                _overloadRatio = 0.0#
+                _explainedShare = 0.0#
                 ' The ratio is skipped when the limit is not above tolerance, so it never divides
                 ' by a near-zero limit. It is kept within 0 to 1.
                 If _limitValues(_rowIndex) > ReportSettings.Tolerance Then
-                    _overloadRatio = (_limitValues(_rowIndex) - Values(_rowIndex2, _columnIndex)) / _limitValues(_rowIndex)
-                    If _overloadRatio < 0.0# Then _overloadRatio = 0.0#
+                    _explainedShare = (_limitValues(_rowIndex) - Values(_rowIndex2, _columnIndex)) / _limitValues(_rowIndex)
+                    If _explainedShare < 0.0# Then _explainedShare = 0.0#
                 End If
 
-                If _sectionCapacity >= ReportSettings.Tolerance Then
+                If _fDenominator >= ReportSettings.Tolerance Then
 
                     ' For example, a fraction of 0.25 with 20 residual degrees of freedom gives a
                     ' demand of 5. A ratio of 0.75 with 3 active rows gives a capacity of 2.25, so
                     ' the F-style ratio is about 2.22.
-                    _utilization = _momentDemand / _sectionCapacity
-                    _momentResult = 1 - MathHelper2.FProbability(_utilization, _activeRowCount, Defaults(0) - _activeRowCount - ExtraRows - 1)
+                    _fRatio = _fNumerator / _fDenominator
+                    _fProbability = 1 - MathHelper2.FProbability(_fRatio, _activeRowCount, Defaults(0) - _activeRowCount - ExtraRows - 1)
 
                 Else
 
                     ' With capacity at or below tolerance the ratio is not computed and 999 is
                     ' reported instead. This also keeps a probability of 0 from winning by ratio.
-                    _utilization = 999.0!
-                    _momentResult = 0.0!
+                    _fRatio = 999.0!
+                    _fProbability = 0.0!
 
                 End If
 
-                ' A candidate must fall below the _bestRatio threshold and beat the largest ratio
-                ' seen so far. If none qualifies, _bestVarNo stays 0 from the reset above.
-                If _momentResult < _bestRatio AndAlso _utilization > _maxUtilization Then
+                ' A candidate must fall below the _enterPLimit threshold and beat the largest ratio
+                ' seen so far. If none qualifies, _enterVarNo stays 0 from the reset above.
+                If _fProbability < _enterPLimit AndAlso _fRatio > _maxEnterF Then
 
-                    _maxUtilization = _utilization
-                    _bestVarNo = _factors(_rowIndex).Var.VarNo
-                    _bestFraction = _remainingFraction
-                    _bestUtilization = _utilization
-                    _deflectionResult = _momentResult
+                    _maxEnterF = _fRatio
+                    _enterVarNo = _factors(_rowIndex).Var.VarNo
+                    _enterFraction = _remainingFraction
+                    _enterF = _fRatio
+                    _enterFProbability = _fProbability
 
                 End If
 
-                If _overloadRatio > 1! Then _overloadRatio = 1.0!
+                If _explainedShare > 1! Then _explainedShare = 1.0!
                 If _reportMode = 1 Then
 
                     If _headerWritten = 0 Then
@@ -222,7 +222,7 @@ Partial Friend NotInheritable Class GridBuilder
                     End If
 
                     _rowCount2 = _rowCount2 + 1
-                    ReportPrinter.WriteRecord(SectionTitles(24), 0, RowNames(_rowIndex), 0, FormatHelpers.FormatNumber(_remainingFraction * 100, StringTable2.GetText(804256)), DoubleSpacing, FormatHelpers.FormatNumber(_utilization, StringTable2.GetText(804256)), DoubleSpacing, FormatHelpers.FormatNumber(_momentResult, StringTable2.GetText(802553)), DoubleSpacing, FormatHelpers.FormatNumber(_overloadRatio, StringTable2.GetText(802553)), DoubleSpacing, PageType)
+                    ReportPrinter.WriteRecord(SectionTitles(24), 0, RowNames(_rowIndex), 0, FormatHelpers.FormatNumber(_remainingFraction * 100, StringTable2.GetText(804256)), DoubleSpacing, FormatHelpers.FormatNumber(_fRatio, StringTable2.GetText(804256)), DoubleSpacing, FormatHelpers.FormatNumber(_fProbability, StringTable2.GetText(802553)), DoubleSpacing, FormatHelpers.FormatNumber(_explainedShare, StringTable2.GetText(802553)), DoubleSpacing, PageType)
 
                     If _rowCount2 = ReportSettings.LayoutSettings.MaxCount Then
                         _headerWritten = 0
@@ -298,12 +298,12 @@ Partial Friend NotInheritable Class GridBuilder
             ' The summary line has already copied the values stored by the previous call, so these
             ' assignments only feed the next call's line. Moving them above the copy would print
             ' this step's figures instead. _sectionOutputs needs an upper bound of at least 6.
-            _sectionOutputs(1) = _shearResult * 100
-            _sectionOutputs(2) = _momentRatio
-            _sectionOutputs(3) = _axialResult
-            _sectionOutputs(4) = _bestFraction * 100
-            _sectionOutputs(5) = _bestUtilization
-            _sectionOutputs(6) = _deflectionResult
+            _sectionOutputs(1) = _removeFraction * 100
+            _sectionOutputs(2) = _removeF
+            _sectionOutputs(3) = _removeFProbability
+            _sectionOutputs(4) = _enterFraction * 100
+            _sectionOutputs(5) = _enterF
+            _sectionOutputs(6) = _enterFProbability
             _rowValues(7) = _finalRatio
             ReportPrinter.WriteRecord(_rowValues(1), DoubleSpacing, _rowValues(2), 0, _rowValues(3), 0, FormatHelpers.FormatNumber(_rowValues(4), StringTable2.GetText(804256)), DoubleSpacing, FormatHelpers.FormatNumber(_rowValues(5), StringTable2.GetText(804256)), DoubleSpacing, FormatHelpers.FormatNumber(_rowValues(6), StringTable2.GetText(802553)), DoubleSpacing, FormatHelpers.FormatNumber(_rowValues(7), StringTable2.GetText(802553)), DoubleSpacing, PageType)
 
