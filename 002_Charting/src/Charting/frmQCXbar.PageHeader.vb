@@ -4,9 +4,9 @@ Namespace Charting
         Private Iterations As Integer
         Private _panelForm As BRAVATRO.PanelFrm
         Private EstimatorKind As PlotData.HeType
-        Private Footer As String
-        Private Opacity As Double
-        Private Padding As Double
+        Private RangeLimitsLabel As String
+        Private RangeLowerLimit As Double
+        Private RangeUpperLimit As Double
         Private Slots() As Integer
         Private _chartParams As ChartDataModule.QCXbarParmsType
         Private CoefficientTable(,) As Double
@@ -32,19 +32,19 @@ Namespace Charting
             'Set up labels for Rbar or Sbar
             '
             If (_chartParams.RangeChart = 0) Then
-                Footer = StringTable2.GetText(179036)
-                ' Opacity and Padding carry the lower and upper control limits into the limits row
-                ' written further down. Footer carries that row's label.
-                Opacity = _chartParams.rbarLow(RowIndex)
-                Padding = _chartParams.rbarUp(RowIndex)
+                RangeLimitsLabel = StringTable2.GetText(179036)
+                ' These carry the lower and upper control limits and that row's label into the
+                ' limits row written further down.
+                RangeLowerLimit = _chartParams.rbarLow(RowIndex)
+                RangeUpperLimit = _chartParams.rbarUp(RowIndex)
             Else
-                Footer = StringTable2.GetText(413402)
-                Opacity = _chartParams.sbarLow(RowIndex)
-                Padding = _chartParams.sbarUp(RowIndex)
+                RangeLimitsLabel = StringTable2.GetText(413402)
+                RangeLowerLimit = _chartParams.sbarLow(RowIndex)
+                RangeUpperLimit = _chartParams.sbarUp(RowIndex)
             End If
             ' A range or standard deviation cannot be negative, so a lower limit computed below
             ' zero is reported as zero. The upper limit is not clamped.
-            If (Opacity < 0) Then Opacity = 0
+            If (RangeLowerLimit < 0) Then RangeLowerLimit = 0
             '
             'Set the notes
             '
@@ -140,7 +140,7 @@ Namespace Charting
             ReportPrinter.SetPosition(EstimatorKind, 0, 0)
             ' The limits row uses the values chosen at the top of this routine, after the lower
             ' limit has been clamped.
-            ReportPrinter.WriteCell(Footer, 0, Opacity, Iterations, Padding, Iterations, EstimatorKind)
+            ReportPrinter.WriteCell(RangeLimitsLabel, 0, RangeLowerLimit, Iterations, RangeUpperLimit, Iterations, EstimatorKind)
             ReportPrinter.Commit(EstimatorKind)
             AppHelpers.Tick()
             '
