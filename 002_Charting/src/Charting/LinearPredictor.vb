@@ -3,7 +3,7 @@ Partial Module LinearPredictor
 
     ''' <summary>
     ''' Fits an autoregression of order arOrder to series and passes its residuals to
-    ''' cb9055078acca8077a10d3c7f025a726b. errorCode stays 0 on success, takes the fit's flag if the
+    ''' ResidualAutocorrelations. errorCode stays 0 on success, takes the fit's flag if the
     ''' fit fails, and is 5 if the correlation step reports a nonzero status.
     ''' </summary>
     Public Sub ComputeResidualCorrelation(ByRef seriesLength As Integer, ByRef arOrder As Integer, ByRef lagCount As Integer, ByRef extraLength As Integer, ByRef series As Double(), ByRef variance As Double, ByRef arCoefficients As Double(), ByRef correlations As Double(), ByRef errorCode As Integer)
@@ -32,7 +32,7 @@ Partial Module LinearPredictor
         If lagCount > 0 Then
             residualCount = seriesLength - arOrder
             workSize = 4 * lagCount
-            cb9055078acca8077a10d3c7f025a726b(residualCount, lagCount, workSize, residuals, variance, correlations, status)
+            ResidualAutocorrelations(residualCount, lagCount, workSize, residuals, variance, correlations, status)
             If status <> 0 Then errorCode = 5
         End If
 

@@ -10,7 +10,7 @@ Partial Module LinearPredictor
     ''' variance. status is 1 (and nothing is computed) when n is not above lagCount or the
     ''' variance is not positive, else 0. workSize is not used.
     ''' </summary>
-    Private Sub cb9055078acca8077a10d3c7f025a726b(ByVal n As Integer, ByVal lagCount As Integer, ByVal workSize As Integer, ByVal x() As Double, ByRef variance As Double, ByRef correlations() As Double, ByRef status As Integer)
+    Private Sub ResidualAutocorrelations(ByVal n As Integer, ByVal lagCount As Integer, ByVal workSize As Integer, ByVal x() As Double, ByRef variance As Double, ByRef correlations() As Double, ByRef status As Integer)
         status = 0
         If n <= lagCount Then status = 1 : Return
         Dim sum As Double = 0
