@@ -23,7 +23,7 @@ Public Class ChartAxisScaleTests
         ' A major tick list typed as "50, 10;  x 30": the word that is no number is left out.
         Dim count As Integer
         Dim values() As Double = Nothing
-        ListParser.cMJSortList("50, 10;  x 30", count, values)
+        ListParser.ParseSortedNumbers("50, 10;  x 30", count, values)
         Assert.Equal(3, count)
         Assert.Equal({10.0, 30.0, 50.0}, {values(1), values(2), values(3)})
     End Sub

@@ -22,7 +22,7 @@ Partial Module AxisRangeCalculator
         Dim values() As Double = Nothing
         Dim i As Integer
         If grid.Active = 0 Or String.IsNullOrEmpty(grid.Txt) Then Exit Sub
-        ListParser.cMJSortList(grid.Txt, n, values)
+        ListParser.ParseSortedNumbers(grid.Txt, n, values)
         For i = 1 To n
             count = count + 1
             If lines Is Nothing OrElse count > lines.GetUpperBound(0) Then ReDim Preserve lines(count)

@@ -146,8 +146,8 @@ Partial Module BoxPlotModule
 			If (RxAxis.Ref.MinLine <> -1.7E+308) And (RxAxis.Ref.MinLine <> ReportSettings.cConstDEFAULTSPLINTERSECT1) Then Zpitl = MathHelper.Smaller(RxAxis.Ref.DataMinNice, RxAxis.Ref.MinLine)
 			If (RxAxis.Ref.MinRefPt <> -1.7E+308) Then Zpitl = MathHelper.Smaller(Zpitl, RxAxis.Ref.MinRefPt)
 			If (RxAxis.Ref.MajorType = 3) Then
-				ListParser.cMJSortList(RxAxis.Ref.MajorList, RxAxis.Ref.NMajor, RxAxis.Ref.XMajor)
-				ListParser.cMJSortList(RxAxis.Ref.MinorList, RxAxis.Ref.NMinor, RxAxis.Ref.XMinor)
+				ListParser.ParseSortedNumbers(RxAxis.Ref.MajorList, RxAxis.Ref.NMajor, RxAxis.Ref.XMajor)
+				ListParser.ParseSortedNumbers(RxAxis.Ref.MinorList, RxAxis.Ref.NMinor, RxAxis.Ref.XMinor)
 				If (RxAxis.Ref.NMajor > 0) Then
 					Zpith = MathHelper.ScaleValue(Zpith, RxAxis.Ref.XMajor(RxAxis.Ref.NMajor))
 					Zpitl = MathHelper.Smaller(Zpitl, RxAxis.Ref.XMajor(1))

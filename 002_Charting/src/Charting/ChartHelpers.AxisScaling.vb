@@ -427,7 +427,7 @@ Partial Module ChartHelpers
         If InAxis.Ref.MajorType = 3 Then
             ' This call fills both the count and the array, which is 1-based. Index 1 and index
             ' NMajor are taken as the two ends of the list.
-            ListParser.cMJSortList(InAxis.Ref.MajorList, InAxis.Ref.NMajor, InAxis.Ref.XMajor)
+            ListParser.ParseSortedNumbers(InAxis.Ref.MajorList, InAxis.Ref.NMajor, InAxis.Ref.XMajor)
             If InAxis.Ref.NMajor > 0 Then
                 MaxX = MathHelper.ScaleValue(MaxX, InAxis.Ref.XMajor(InAxis.Ref.NMajor))
                 MinX = MathHelper.cJJMinNumber(MinX, InAxis.Ref.XMajor(1))
@@ -436,7 +436,7 @@ Partial Module ChartHelpers
 
         'Minor Spacing list option
         If InAxis.Ref.MinorType = 3 Then
-            ListParser.cMJSortList(InAxis.Ref.MinorList, InAxis.Ref.NMinor, InAxis.Ref.XMinor)
+            ListParser.ParseSortedNumbers(InAxis.Ref.MinorList, InAxis.Ref.NMinor, InAxis.Ref.XMinor)
             If InAxis.Ref.NMinor > 0 Then
                 MaxX = MathHelper.ScaleValue(MaxX, InAxis.Ref.XMinor(InAxis.Ref.NMinor))
                 MinX = MathHelper.cJJMinNumber(MinX, InAxis.Ref.XMinor(1))

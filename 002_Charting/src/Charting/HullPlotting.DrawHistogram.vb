@@ -64,7 +64,7 @@ Partial Module HullPlotting
         ' The listed values (specification limits, targets) as vertical lines across the box.
         Dim gridCount As Integer
         Dim gridValues() As Double = Nothing
-        If Not String.IsNullOrEmpty(settings.XGridValues) Then ListParser.cMJSortList(settings.XGridValues, gridCount, gridValues)
+        If Not String.IsNullOrEmpty(settings.XGridValues) Then ListParser.ParseSortedNumbers(settings.XGridValues, gridCount, gridValues)
         For j = 1 To gridCount
             If AxisRangeCalculator.IsWithin(gridValues(j), plot.Axis(3).Ref.Minimum, plot.Axis(3).Ref.Maximum) Then
                 Dim x As Integer = CInt(gridValues(j) * plot.Axis(3).Slope + plot.Axis(3).Intercept)

@@ -5,7 +5,7 @@ Module ListParser
     ''' The numbers of a list typed with blanks, commas or semicolons between them, sorted upward into
     ''' values(1) to values(count); words that are not numbers are left out.
     ''' </summary>
-    Public Sub cMJSortList(ByVal listText As String, ByRef count As Integer, ByRef values() As Double)
+    Public Sub ParseSortedNumbers(ByVal listText As String, ByRef count As Integer, ByRef values() As Double)
         count = 0
         ReDim values(0)
         If listText Is Nothing Then Exit Sub
