@@ -23,7 +23,7 @@ Namespace Charting
             Select Case reportType
                 Case 1
                     'Regression plot section.
-                    If _pageWidth <> 0 Then
+                    If _regressionPlotEnabled <> 0 Then
                         FillRegressionPlot(groupIndex)
                     End If
                     Document.FirstSectionTitle = 1
@@ -34,7 +34,7 @@ Namespace Charting
 
                 Case 2
                     'Difference plot section.
-                    If _offsetX <> 0 Then
+                    If _differencePlotEnabled <> 0 Then
                         FillResidualPlot(groupIndex)
                     End If
                     Document.FirstSectionTitle = 1
@@ -45,9 +45,9 @@ Namespace Charting
                     'Group detail section.
                     If _groupPlotEnabled <> 0 Then
                         ' One export runs for each pair of group entry and entry item, giving
-                        ' _groupCount × _currentRow calls. Both arrays are read from index 1.
+                        ' _groupCount × _entryItemCount calls. Both arrays are read from index 1.
                         For G = 1 To _groupCount
-                            For I = 1 To _currentRow
+                            For I = 1 To _entryItemCount
                                 Deming_MakePlotFile(_groupEntries(G), _entryItems(I), groupIndex)
                             Next I
                         Next G

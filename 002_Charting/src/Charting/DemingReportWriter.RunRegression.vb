@@ -7,8 +7,8 @@ Namespace Charting
             _firstRow = 1
 
             'determine the rows to process
-            _leftMargin = ExportHelpers.GetLastDataRow()
-            _bottomMargin = _leftMargin
+            _lastDataRow = ExportHelpers.GetLastDataRow()
+            _lastRow = _lastDataRow
 
             ' Variable arrays are used from index 1, and element 0 stays unused.
             Dim Y(_regression.NumYVars) As ValueModule.ValueType
@@ -93,7 +93,7 @@ Namespace Charting
                 Dim L_aryLevelsStr(_regression.NumGroupingVars, L_aryNumLevels) As Object
                 Dim L_aryNumEachLevel(1) As Integer
                 Dim L_aryData(0, 0) As Object
-                For Row1 As Integer = _firstRow To _bottomMargin
+                For Row1 As Integer = _firstRow To _lastRow
                     ' Every 100 rows the UI is given time to respond and a progress note shows the
                     ' row reached.
                     If Row1 Mod 100 = 0 Then
@@ -140,14 +140,14 @@ Namespace Charting
             For Gnum = 1 To _regression.NumGroupingLevels
                 ' Each group is sized for the full row range, because one group may take every
                 ' row.
-                _regression.Group(Gnum).SetupGroupSums(_bottomMargin, _regression.NumYVars, _regression.NumXVars)
+                _regression.Group(Gnum).SetupGroupSums(_lastRow, _regression.NumYVars, _regression.NumXVars)
             Next Gnum
 
             'GET GROUP DATA
             _regression.NumRowsProcessed = 0
             _regression.MissingCount = 0
 
-            For Row As Integer = _firstRow To _bottomMargin
+            For Row As Integer = _firstRow To _lastRow
                 ' This pass counts every row in the range, filtered or not. NumRowsProcessed is
                 ' therefore zero only when the range is empty.
                 _regression.NumRowsProcessed = _regression.NumRowsProcessed + 1

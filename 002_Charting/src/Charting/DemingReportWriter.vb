@@ -13,7 +13,7 @@ Partial Friend NotInheritable Class DemingReportWriter
 	Private _panelForm As BRAVATRO.PanelFrm
 	Private Document As PlotData.HeType
 	
-	Private _leftMargin As Integer
+	Private _lastDataRow As Integer
 	Private _rightMargin As Integer
 	''' <summary>
 	''' These arrays are declared without bounds, so each stays Nothing until it is assigned or
@@ -21,7 +21,7 @@ Partial Friend NotInheritable Class DemingReportWriter
 	''' </summary>
 	Private _columnDefinitions() As PlotData.VariableInfo
 	Private _firstRow As Integer
-	Private _bottomMargin As Integer
+	Private _lastRow As Integer
 	Private _rulers() As PlotData.RulerType
 	Private LineCount As Integer
 	
@@ -42,9 +42,9 @@ Partial Friend NotInheritable Class DemingReportWriter
 	Private _scaleFactor As Integer
 	Private _printerDpi As Integer
 
-	Private _pageWidth As Integer
+	Private _regressionPlotEnabled As Integer
 	Private _pageHeight As Integer
-	Private _offsetX As Integer
+	Private _differencePlotEnabled As Integer
 	
 	''' <summary>
 	''' The group switches are Integers, not Booleans. With Option Strict Off, any nonzero value
@@ -61,7 +61,7 @@ Partial Friend NotInheritable Class DemingReportWriter
 	Private _entryItems() As GroupEntry
 	
 	Private _groupCount As Integer
-	Private _currentRow As Integer
+	Private _entryItemCount As Integer
 	Private _currentColumn As Integer
 	Private _maxRows As Integer
 	Private _numberFormat As PlotData.DecimalFormatType
