@@ -101,45 +101,45 @@ Partial Friend NotInheritable Class DataAnalyzer
 
             StepCount += 1
 
-            ' Delta is the number of groups minus one and Gamma is this variable's case total
+            ' BetweenDF is the number of groups minus one and WithinDF is this variable's case total
             ' minus the groups. For example, InputPosition 3 and Contingency 30 give 2 and 27.
-            Delta = InputPosition - 1
-            Gamma = Contingency(0, SampleIndex) - InputPosition
+            BetweenDF = InputPosition - 1
+            WithinDF = Contingency(0, SampleIndex) - InputPosition
             ' Redimensioning clears the previous row, so a variable without positive degrees of
             ' freedom prints only its name with empty cells.
             ReDim ColumnValues(6)
 
-            If Delta > 0 And Gamma > 0 Then
-                If Delta > 0 Then
+            If BetweenDF > 0 And WithinDF > 0 Then
+                If BetweenDF > 0 Then
                     ' Between mean square. With YValues 50 and XValues 27 it is (50 - 27) / 2 =
                     ' 11.5.
-                    RSquared = (YValues(SampleIndex) - XValues(SampleIndex)) / (InputPosition - 1)
+                    BetweenMeanSquare = (YValues(SampleIndex) - XValues(SampleIndex)) / (InputPosition - 1)
                 Else
-                    RSquared = 0
+                    BetweenMeanSquare = 0
                 End If
-                If Gamma > 0 Then
+                If WithinDF > 0 Then
                     ' Within mean square, for example 27 / 27 = 1, which gives an F of 11.5 / 1 =
                     ' 11.5.
-                    SumSquares = XValues(SampleIndex) / (Contingency(0, SampleIndex) - InputPosition)
+                    WithinMeanSquare = XValues(SampleIndex) / (Contingency(0, SampleIndex) - InputPosition)
                 Else
-                    SumSquares = 0
+                    WithinMeanSquare = 0
                 End If
                 ' A zero or negative within mean square would make the division invalid, so F is
                 ' set to 0.
-                If SumSquares > 0 Then
-                    Angle = RSquared / SumSquares
+                If WithinMeanSquare > 0 Then
+                    FRatio = BetweenMeanSquare / WithinMeanSquare
                 Else
-                    Angle = 0
+                    FRatio = 0
                 End If
-                ' The probability is the upper tail of the F distribution at Angle with Delta and
-                ' Gamma degrees of freedom.
-                Ratio = 1 - MathHelper2.CumulativeF(Angle, Delta, Gamma)
-                ColumnValues(1) = Delta
-                ColumnValues(2) = Gamma
-                ColumnValues(3) = RSquared
-                ColumnValues(4) = SumSquares
-                ColumnValues(5) = FormatHelpers.FormatNumber(Angle, ResourceStrings.GetString(804256))
-                ColumnValues(6) = FormatHelpers.FormatNumber(Ratio, ResourceStrings.GetString(802553))
+                ' The probability is the upper tail of the F distribution at FRatio with BetweenDF and
+                ' WithinDF degrees of freedom.
+                PValue = 1 - MathHelper2.CumulativeF(FRatio, BetweenDF, WithinDF)
+                ColumnValues(1) = BetweenDF
+                ColumnValues(2) = WithinDF
+                ColumnValues(3) = BetweenMeanSquare
+                ColumnValues(4) = WithinMeanSquare
+                ColumnValues(5) = FormatHelpers.FormatNumber(FRatio, ResourceStrings.GetString(804256))
+                ColumnValues(6) = FormatHelpers.FormatNumber(PValue, ResourceStrings.GetString(802553))
             End If
 
             ReportPrinter.WriteCell(CategoryNames(SampleIndex), 0, ColumnValues(1), ObservationCount, ColumnValues(2), ObservationCount, ColumnValues(3), ObservationCount, ColumnValues(4), ObservationCount, ColumnValues(5), ObservationCount, ColumnValues(6), ObservationCount, HeKind)

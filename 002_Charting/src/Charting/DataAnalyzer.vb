@@ -36,16 +36,16 @@ Partial Friend NotInheritable Class DataAnalyzer
     Private Maximum As Double
     Private Lambda As Double
     Private Sigma As Double
-    Private Gamma As Double
-    Private Delta As Double
+    Private WithinDF As Double
+    Private BetweenDF As Double
     Private GroupIndices() As Integer
     Private Epsilon As Double
     Private Coordinates() As Double
     Private FactorCount As Integer
-    Private Angle As Double
+    Private FRatio As Double
     Private Level As Integer
     Private _errorMessage As String
-    Private Ratio As Double
+    Private PValue As Double
     Private _panel As BRAVATRO.PanelFrm
     Private HeKind As PlotData.HeType
     Private ItemIndex As Integer
@@ -85,8 +85,8 @@ Partial Friend NotInheritable Class DataAnalyzer
     Private SortedIndices() As Integer
     Private MinValues() As Double 'Minimum value of each variable
     Private RecordFlag As Integer
-    Private SumSquares As Double
-    Private RSquared As Double
+    Private WithinMeanSquare As Double
+    Private BetweenMeanSquare As Double
     Private MatrixPrintMode As MatrixPrinter.MatPrintType
     Private ColumnMap() As Integer
     Private ClusterCount As Integer
