@@ -126,7 +126,7 @@ Partial Friend NotInheritable Class DataAnalyzer
         Me.RowOrder(Me.PageIndex) = Me.RowOrder(Me.PageIndex) + 1
         ' The weights are recomputed for the new sizes n-1 and m+1.
         Me.ResidualValues(Me.ColumnLimit) = Me.Tolerance / Me.Scale
-        Me.WeightValues(Me.ColumnLimit) = Me.LineThickness
+        Me.WeightValues(Me.ColumnLimit) = Me.BigValue
         If Me.Tolerance > 1.0# Then
             Me.WeightValues(Me.ColumnLimit) = Me.Tolerance / (Me.Tolerance - 1.0#)
         End If

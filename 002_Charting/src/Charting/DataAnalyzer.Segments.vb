@@ -190,9 +190,9 @@ Partial Friend NotInheritable Class DataAnalyzer
                             RowOrder(PageIndex) = RowOrder(PageIndex) + 1
 
                             ResidualValues(ColumnLimit) = Tolerance / Scale
-                            WeightValues(ColumnLimit) = LineThickness
+                            WeightValues(ColumnLimit) = BigValue
                             ' A cluster left with one case would make n/(n-1) divide by zero, so
-                            ' LineThickness is used instead.
+                            ' BigValue is used instead.
                             If Tolerance > 1 Then
                                 WeightValues(ColumnLimit) = Tolerance / (Tolerance - 1)
                             End If

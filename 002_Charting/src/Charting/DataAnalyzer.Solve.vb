@@ -3,8 +3,8 @@ Namespace Charting
 Partial Friend NotInheritable Class DataAnalyzer
 
     Private Sub Solve()
-        ReDim Coordinates(2)
-        LineThickness = 1.0E+10
+        ReDim NearestDistances(2)
+        BigValue = 1.0E+10
         FactorCount = 3
         ' At least two clusters are needed, and fewer clusters than records. Otherwise FactorCount
         ' stays 3.
@@ -19,28 +19,28 @@ Partial Friend NotInheritable Class DataAnalyzer
             _records(CurrentRow).PrimaryCluster = 1 'PrimaryCluster is the cluster to which the case is to be assigned
             _records(CurrentRow).SecondaryCluster = 2
             For PlotIndex = 1 To 2
-                Coordinates(PlotIndex) = 0.0
+                NearestDistances(PlotIndex) = 0.0
                 RecordCount = 0
                 For _innerIndex = 1 To VariableTotal
                     ' -1.7E+308 marks a missing value, so that variable is left out of the
                     ' distance.
                     If _values(_innerIndex) <> -1.7E+308 Then
                         MeanSquare = _values(_innerIndex) - ValueMatrix(PlotIndex, _innerIndex)
-                        Coordinates(PlotIndex) = Coordinates(PlotIndex) + MeanSquare * MeanSquare
+                        NearestDistances(PlotIndex) = NearestDistances(PlotIndex) + MeanSquare * MeanSquare
                         RecordCount += 1
                     End If
                 Next
                 ' This scales the distance up to the full variable count so rows with missing
                 ' values compare fairly. For example, a squared sum of 6 over 3 of 4 variables
                 ' gives 6 / 3 * 4 = 8.
-                Coordinates(PlotIndex) = Coordinates(PlotIndex) / RecordCount * VariableTotal
+                NearestDistances(PlotIndex) = NearestDistances(PlotIndex) / RecordCount * VariableTotal
             Next
-            ' From here on, Coordinates(1) holds the nearest distance and Coordinates(2) the
+            ' From here on, NearestDistances(1) holds the nearest distance and NearestDistances(2) the
             ' second nearest.
-            If Coordinates(1) > Coordinates(2) Then
+            If NearestDistances(1) > NearestDistances(2) Then
                 _records(CurrentRow).PrimaryCluster = 2
                 _records(CurrentRow).SecondaryCluster = 1
-                MathHelper.Swap(Coordinates(1), Coordinates(2))
+                MathHelper.Swap(NearestDistances(1), NearestDistances(2))
             End If
             If ProcessedCount <> 2 Then
                 For DecimalPlaces = 3 To ProcessedCount
@@ -54,19 +54,19 @@ Partial Friend NotInheritable Class DataAnalyzer
                             ' Stop summing once this center can no longer beat the second best.
                             ' Scaling by VariableTotal / RecordCount is never below 1, so the
                             ' candidate is still rejected.
-                            If Threshold >= Coordinates(2) Then Exit For
+                            If Threshold >= NearestDistances(2) Then Exit For
                         End If
                     Next
                     Threshold = Threshold / RecordCount * VariableTotal
-                    If Threshold < Coordinates(2) Then
-                        If Threshold >= Coordinates(1) Then
-                            Coordinates(2) = Threshold
+                    If Threshold < NearestDistances(2) Then
+                        If Threshold >= NearestDistances(1) Then
+                            NearestDistances(2) = Threshold
                             _records(CurrentRow).SecondaryCluster = DecimalPlaces
                         Else
                             ' A new nearest center moves the old nearest down to second place.
-                            Coordinates(2) = Coordinates(1)
+                            NearestDistances(2) = NearestDistances(1)
                             _records(CurrentRow).SecondaryCluster = _records(CurrentRow).PrimaryCluster
-                            Coordinates(1) = Threshold
+                            NearestDistances(1) = Threshold
                             _records(CurrentRow).PrimaryCluster = DecimalPlaces
                         End If
                     End If
@@ -115,7 +115,7 @@ Partial Friend NotInheritable Class DataAnalyzer
             ' With n members, the factors are n/(n+1) and n/(n-1). For n = 4 these are 0.8 and
             ' 1.333. A single-member cluster keeps the 1.0E+10 weight instead.
             ResidualValues(DecimalPlaces) = MinOffset / (MinOffset + 1.0)
-            WeightValues(DecimalPlaces) = LineThickness
+            WeightValues(DecimalPlaces) = BigValue
             If MinOffset > 1.0 Then WeightValues(DecimalPlaces) = MinOffset / (MinOffset - 1.0)
             RankPositions(DecimalPlaces) = 1
             ColumnMap(DecimalPlaces) = -1

@@ -9,7 +9,7 @@ Partial Friend NotInheritable Class DataAnalyzer
     Private Tolerance As Double
     Private WeightValues() As Double
     Private ResidualValues() As Double
-    Private LineThickness As Single
+    Private BigValue As Single
     Private BreakParameters As PlotData.BreakParmType 'Scatter plot matrix page breaks
     Private ReportTitle As String
     Private ValueMatrix(,) As Double
@@ -40,7 +40,7 @@ Partial Friend NotInheritable Class DataAnalyzer
     Private BetweenDF As Double
     Private GroupIndices() As Integer
     Private Epsilon As Double
-    Private Coordinates() As Double
+    Private NearestDistances() As Double
     Private FactorCount As Integer
     Private FRatio As Double
     Private Level As Integer
