@@ -31,12 +31,12 @@ Namespace Charting
                     If ConditionChecker.TryAdvance(i) Then
                         .SampleSize = .SampleSize + 1
                         _cellReference.Row = i
-                        _cachedObject = ExportHelpers.GetRowValue(_cellReference)
+                        _cellValue = ExportHelpers.GetRowValue(_cellReference)
                         If Not _cellReference.IsMissing Then
                             .TrueHalf = .TrueHalf + 1
-                            .SampleMean = .SampleMean + _cachedObject
+                            .SampleMean = .SampleMean + _cellValue
                             ' Runs is 1-based; index 0 is never filled.
-                            .Runs(.TrueHalf) = _cachedObject
+                            .Runs(.TrueHalf) = _cellValue
                         End If
                     End If
                 Next i

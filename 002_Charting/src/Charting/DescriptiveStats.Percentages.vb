@@ -83,13 +83,13 @@ Partial Friend NotInheritable Class DescriptiveStats
                 End If
                 If ConditionChecker.TryAdvance(i) Then
                     _cellReference.Row = i
-                    _cachedObject = ExportHelpers.GetRowValue(_cellReference)
+                    _cellValue = ExportHelpers.GetRowValue(_cellReference)
                     If Not _cellReference.IsMissing Then
-                        category = RankStatistics.FindValueIndex(_cachedObject, .CategoryCount, 1, _cellReference.DataType, categories)
+                        category = RankStatistics.FindValueIndex(_cellValue, .CategoryCount, 1, _cellReference.DataType, categories)
                         If category = 0 Then
                             .CategoryCount += 1
                             category = .CategoryCount
-                            categories(1, category) = _cachedObject
+                            categories(1, category) = _cellValue
                         End If
                         .RowCount += 1
                         .Sequence(.RowCount) = category

@@ -20,10 +20,10 @@ Namespace Charting
                 Case ProbabilityCalculator.ComputeMode.Detailed, ProbabilityCalculator.ComputeMode.Ratios
                     table.SectionTitle2 = StringTable2.GetText(1177576) + _codeSuffix
             End Select
-            table.HeaderStyle = _fieldWidth
-            table.ColumnJustify = CInt(_fontSpec)
-            table.WidthMode = _category
-            table.CustomWidthsText = _label
+            table.HeaderStyle = _headerStyle
+            table.ColumnJustify = CInt(_columnJustify)
+            table.WidthMode = _widthMode
+            table.CustomWidthsText = _customWidthsText
             table.NumHeaders2 = _columnCount
             table.DoubleSpace2 = True
             table.ColumnHeading2 = StringTable2.GetText(1177615)
@@ -125,10 +125,10 @@ Namespace Charting
             Dim table As MatrixPrinter.MatrixTable
             table.Initialize()
             table.SectionTitle2 = StringTable2.GetText(1177906) + _codeSuffix
-            table.HeaderStyle = _fieldWidth
-            table.ColumnJustify = CInt(_fontSpec)
-            table.WidthMode = _category
-            table.CustomWidthsText = _label
+            table.HeaderStyle = _headerStyle
+            table.ColumnJustify = CInt(_columnJustify)
+            table.WidthMode = _widthMode
+            table.CustomWidthsText = _customWidthsText
             table.NumHeaders2 = _columnCount
             table.DoubleSpace2 = True
             table.ColumnHeading2 = StringTable2.GetText(1177615)

@@ -2,7 +2,7 @@ Namespace Charting
 Partial Friend NotInheritable Class DescriptiveStats
 #Region "   ***** Create Plots *****"
 
-    Dim _cachedObject As Object ' Central Data Object
+    Dim _cellValue As Object ' Central Data Object
     Dim _headerLabels() As String
     Dim _footerLabels() As String
     Dim _pageCount As Integer ' Count of Number of Variables
@@ -24,7 +24,7 @@ Partial Friend NotInheritable Class DescriptiveStats
     Dim _annotations() As PlotData.VariableInfo
     Dim _panel As BRAVATRO.PanelFrm
     Dim _sequenceNo As Integer
-    Dim _fieldWidth As Integer
+    Dim _headerStyle As Integer
     Dim _dataStart As Integer
     Dim _dataEnd As Integer
     Dim _marginTop As Integer
@@ -45,9 +45,9 @@ Partial Friend NotInheritable Class DescriptiveStats
     Dim _minValue As Double
     Dim _maxValue As Double
     Dim _columnCount As Integer
-    Dim _fontSpec As MatrixPrinter.JustifyKind
-    Dim _category As MatrixPrinter.ColumnWidthMode
-    Dim _label As String
+    Dim _columnJustify As MatrixPrinter.JustifyKind
+    Dim _widthMode As MatrixPrinter.ColumnWidthMode
+    Dim _customWidthsText As String
     Dim _totalCount As Integer
     Dim _columnWidths() As Integer
 
