@@ -248,7 +248,7 @@ Namespace Charting
 						' line.
 						zline = Replace(zline, StringTable2.GetText(171779), StringTable2.GetText(276737))
 						lines(i) = zline
-						_caretIndex = i
+						_linesRead = i
 						_lastLineIndex = i
 
 						If _dataReader.EndOfFile() Then
@@ -256,19 +256,19 @@ Namespace Charting
 						End If
 					Next i
 				End If
-				While _caretIndex < 2
-					lines(_caretIndex + 1) = StringTable2.GetText(175687)
-					_caretIndex = _caretIndex + 1
+				While _linesRead < 2
+					lines(_linesRead + 1) = StringTable2.GetText(175687)
+					_linesRead = _linesRead + 1
 				End While
 
 				' Up to 200 lines are read, but the grid has only 50 preview rows. For example,
 				' 200 lines read gives 50.
-				_dataRows = MathHelper.Min(_caretIndex, MaxPreviewRows)
+				_dataRows = MathHelper.Min(_linesRead, MaxPreviewRows)
 
-				For j = 1 To _caretIndex - 1
+				For j = 1 To _linesRead - 1
 					DataFileTextBox.Text &= lines(j) & StringTable2.GetText(175687)
 				Next j
-				DataFileTextBox.Text &= lines(_caretIndex)
+				DataFileTextBox.Text &= lines(_linesRead)
 
 				' Only delimited files get a guessed delimiter. CSV keeps DefaultCode from the
 				' form load.
@@ -276,10 +276,10 @@ Namespace Charting
 					' Only the last line read is tested, and the first match wins, so the order of
 					' these checks decides the guess when a line holds several candidate
 					' delimiters.
-					If InStr(lines(_caretIndex), StringTable2.GetText(276737)) <> 0 Then
+					If InStr(lines(_linesRead), StringTable2.GetText(276737)) <> 0 Then
 						Delim3.Checked = True
 						ImportInfo.Delimiter = StringTable2.GetText(171779)
-					ElseIf InStr(lines(_caretIndex), ValueModule.DefaultCode) <> 0 Then
+					ElseIf InStr(lines(_linesRead), ValueModule.DefaultCode) <> 0 Then
 						' When DefaultCode is the same text as the 76844 entry, the Alt option is
 						' checked instead of the Default one, although the delimiter stored is the
 						' same.
@@ -289,13 +289,13 @@ Namespace Charting
 							Delim0.Checked = True
 						End If
 						ImportInfo.Delimiter = ValueModule.DefaultCode
-					ElseIf InStr(lines(_caretIndex), StringTable2.GetText(37146)) <> 0 Then
+					ElseIf InStr(lines(_linesRead), StringTable2.GetText(37146)) <> 0 Then
 						Delim0.Checked = True
 						ImportInfo.Delimiter = StringTable2.GetText(37146)
-					ElseIf InStr(lines(_caretIndex), StringTable2.GetText(50052)) <> 0 Then
+					ElseIf InStr(lines(_linesRead), StringTable2.GetText(50052)) <> 0 Then
 						Delim4.Checked = True
 						ImportInfo.Delimiter = StringTable2.GetText(50052)
-					ElseIf InStr(lines(_caretIndex), StringTable2.GetText(76844)) <> 0 Then
+					ElseIf InStr(lines(_linesRead), StringTable2.GetText(76844)) <> 0 Then
 						Delim1.Checked = True
 						ImportInfo.Delimiter = StringTable2.GetText(76844)
 					Else

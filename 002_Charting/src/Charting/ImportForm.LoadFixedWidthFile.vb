@@ -342,14 +342,14 @@ Partial Friend NotInheritable Class ImportForm
             firstLine = ImportInfo.LinesPerObs * (ImportInfo.VarNamesRow - 1) + 1
             lastLine = firstLine + ImportInfo.LinesPerObs - 1
 
-            ' When the caret line falls inside the header block, the red part is lengthened by
-            ' GetLineOffset(_caretIndex).
-            If lastLine >= _caretIndex And firstLine <= _caretIndex Then
+            ' When the last line read falls inside the header block, the red part is lengthened by
+            ' GetLineOffset(_linesRead).
+            If lastLine >= _linesRead And firstLine <= _linesRead Then
 
                 'Last part selected fell on the last page displayed
                 startChar = GetCharIndexFromLineColumn(firstLine, 0)
                 endChar = GetCharIndexFromLineColumn(lastLine + 1, 0)
-                selLength = endChar - startChar + GetLineOffset(_caretIndex)
+                selLength = endChar - startChar + GetLineOffset(_linesRead)
                 'Lines Formatted for the last page displayed
             Else
 
@@ -368,7 +368,7 @@ Partial Friend NotInheritable Class ImportForm
             If ImportInfo.VarNamesRow > 1 Then
 
                 'If possible highlight the first obs in light gray
-                If firstLine <= _caretIndex Then
+                If firstLine <= _linesRead Then
                     'start of Long Line occured on last page displayed 
                     'Long Line section starts after title line on last page displayed
                     Me.DataFileTextBox.SelectionStart = 0

@@ -46,7 +46,7 @@ Partial Friend NotInheritable Class ImportForm
             If ImportInfo.HasSheets Then
                 ' sheetNumber is 1-based; the native index is 0-based.
                 ret = StatTransferNative.SetWksPage(fName, sheetNumber - 1)
-            ElseIf _pageIndex > 1 Then
+            ElseIf _tableCount > 1 Then
                 ret = StatTransferNative.SetMember(fName, _tableNames(sheetNumber - 1))
             End If
 

@@ -355,16 +355,16 @@ Partial Friend NotInheritable Class ImportForm
 			If StatTransferNative.FormatHasMembers(envHandle) Then
 
 				'Build list of SQL TABLEs
-				_pageIndex = StatTransferNative.ReadMembers(envHandle)
-				If _pageIndex > 0 Then
-					ReDim _tableNames(_pageIndex - 1)
-					For itemIndex = 0 To _pageIndex - 1
+				_tableCount = StatTransferNative.ReadMembers(envHandle)
+				If _tableCount > 0 Then
+					ReDim _tableNames(_tableCount - 1)
+					For itemIndex = 0 To _tableCount - 1
 						messageText = Space(256)
 						StatTransferNative.GetMemberName(envHandle, itemIndex, messageText)
 						_tableNames(itemIndex) = LineParser.CleanText(messageText)
 					Next
 					lstSheets.SelectionMode = SelectionMode.One
-					listCount = _pageIndex
+					listCount = _tableCount
 				Else
 					ImportInfo.HasTables = False
 				End If
@@ -399,7 +399,7 @@ Partial Friend NotInheritable Class ImportForm
 				'Select the next sheet/table
 				If ImportInfo.HasSheets Then
 					pageResult = StatTransferNative.SetWksPage(envHandle, itemIndex - 1)
-				ElseIf _pageIndex > 1 Then
+				ElseIf _tableCount > 1 Then
 					' Reached only with more than one table. Otherwise the current sheet, member
 					' or file is read as is.
 					pageResult = StatTransferNative.SetMember(envHandle, _tableNames(itemIndex - 1))

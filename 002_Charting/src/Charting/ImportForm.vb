@@ -114,7 +114,7 @@ Partial Friend NotInheritable Class ImportForm
     Private _dataStartRow As Integer
     Private _lookupCount As Integer
     Private _selectedColumnIndex As Integer
-    Private _pageIndex As Integer
+    Private _tableCount As Integer
     Private _tableNames As String()
     Private _importColumnIndexes As Integer()
     Private _isInitialized As Boolean = True
@@ -135,7 +135,7 @@ Partial Friend NotInheritable Class ImportForm
     ''' </summary>
     Private _cellData(1, 1) As Object
     Private Const MaxPreviewRows As Integer = 50
-    Private _caretIndex As Integer
+    Private _linesRead As Integer
     Private _dataRows As Integer
     Private _lastLineIndex As Integer
     Private WidthPadding As Integer = 300
