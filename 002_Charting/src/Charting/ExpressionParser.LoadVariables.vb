@@ -240,25 +240,25 @@ Namespace Charting
 						' TaggedObjects each time, so a later target in the same row sees the
 						' values just computed for earlier ones.
 						Do While AlignmentPadding <= TargetCount
-							StreamFlags = 0
-							For TokenIndex = 1 To StreamLength
+							LookupCount = 0
+							For TokenIndex = 1 To ColumnRefCount
 								' HeaderSize 0 means one column at HeaderOffset. Otherwise the
 								' range HeaderOffset to HeaderSize is flattened, so 3 to 5 adds
 								' three values.
 								If SectionRecords(TokenIndex).HeaderSize = 0 Then
-									StreamFlags = StreamFlags + 1
+									LookupCount = LookupCount + 1
 									If TableIndex <= EndRow Then
-										LookupTable(StreamFlags) = TaggedObjects(SectionRecords(TokenIndex).HeaderOffset)
+										LookupTable(LookupCount) = TaggedObjects(SectionRecords(TokenIndex).HeaderOffset)
 									Else
-										LookupTable(StreamFlags) = -1.7E+308
+										LookupTable(LookupCount) = -1.7E+308
 									End If
 								Else
 									For _searchIndex = SectionRecords(TokenIndex).HeaderOffset To SectionRecords(TokenIndex).HeaderSize
-										StreamFlags = StreamFlags + 1
+										LookupCount = LookupCount + 1
 										If TableIndex <= EndRow Then
-											LookupTable(StreamFlags) = TaggedObjects(_searchIndex)
+											LookupTable(LookupCount) = TaggedObjects(_searchIndex)
 										Else
-											LookupTable(StreamFlags) = -1.7E+308
+											LookupTable(LookupCount) = -1.7E+308
 										End If
 									Next
 								End If
@@ -267,10 +267,10 @@ Namespace Charting
 								PostfixTokens(TokenIndex) = savedNames(TokenIndex)
 							Next
 							NextValueSlot = 1
-							ByteCount = 0
+							LookupIndex = 0
 							TokenIndex = 1
 							' Postfix evaluation. Variable tokens take LookupTable entries
-							' strictly in order through ByteCount, so the token order must match
+							' strictly in order through LookupIndex, so the token order must match
 							' the order in which the table was filled.
 							Do While TokenIndex <= ReserveIndex
 								CurrentToken = PostfixTokens(TokenIndex)
@@ -284,22 +284,22 @@ Namespace Charting
 										ValueStack(NextValueSlot) = KeyNames(CInt(MathHelper.ParseIntegerPart(Mid(CurrentToken, 2, 3))))
 										NextValueSlot = NextValueSlot + 1
 									Case StringTable2.GetText(413405)
-										ContentType = CurrentToken
-										ChecksumSeed = 0
-										Checksum = InStr(ContentType, StringTable2.GetText(318739))
-										If Checksum > 0 Then
-											FormulaHelpers.ParseIntervalBounds(ContentType, ColumnLimit, Checksum, ChecksumSeed, HeaderOffset, HeaderSize, StatusFlags, StatusCode, _errorMessage)
+										RangeText = CurrentToken
+										RangeSpan = 0
+										MarkerPos = InStr(RangeText, StringTable2.GetText(318739))
+										If MarkerPos > 0 Then
+											FormulaHelpers.ParseIntervalBounds(RangeText, ColumnLimit, MarkerPos, RangeSpan, RangeFirst, RangeLast, RangeCommaPos, RangeEndPos, _errorMessage)
 											If _errorMessage > "" Then
 												GoTo Failed
 											End If
-											For _searchIndex = HeaderOffset To HeaderSize
-												ByteCount = ByteCount + 1
-												ValueStack(NextValueSlot) = LookupTable(ByteCount)
+											For _searchIndex = RangeFirst To RangeLast
+												LookupIndex = LookupIndex + 1
+												ValueStack(NextValueSlot) = LookupTable(LookupIndex)
 												NextValueSlot = NextValueSlot + 1
 											Next
 										Else
-											ByteCount = ByteCount + 1
-											ValueStack(NextValueSlot) = LookupTable(ByteCount)
+											LookupIndex = LookupIndex + 1
+											ValueStack(NextValueSlot) = LookupTable(LookupIndex)
 											NextValueSlot = NextValueSlot + 1
 										End If
 									Case StringTable2.GetText(498253)

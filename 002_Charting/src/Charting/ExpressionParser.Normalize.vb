@@ -282,7 +282,7 @@ Partial Friend NotInheritable Class ExpressionParser
                         If RangeMarkCount > 1 Then _errorMessage = ReportSettings.Messages(491) : Exit Sub
                     End If
                 Loop
-                StreamLength = StreamLength + 1
+                ColumnRefCount = ColumnRefCount + 1
                 FormulaPos = FormulaPos + 1
                 TokenIndex = TokenIndex + 1
                 Tokens(TokenIndex) = TokenText
@@ -307,8 +307,8 @@ Partial Friend NotInheritable Class ExpressionParser
                         End If
                     End If
                 End If
-                SectionRecords(StreamLength).HeaderOffset = CInt(FirstColumn)
-                SectionRecords(StreamLength).HeaderSize = CInt(LastColumn)
+                SectionRecords(ColumnRefCount).HeaderOffset = CInt(FirstColumn)
+                SectionRecords(ColumnRefCount).HeaderSize = CInt(LastColumn)
             ElseIf StringTable2.GetText(175864) = TokenText Then
                 ReadQuotedText()
             ElseIf InStr(operandChars, TokenText) > 0 Then

@@ -30,20 +30,20 @@ Partial Friend NotInheritable Class ExpressionParser
             ' ParenDepth is the paren depth, starting at 1 inside the call. The scan stops at
             ' the matching ")", and separators inside nested parens are not counted.
             SeparatorCount = 0 : ScanPos = FormulaPos + 1 : ParenDepth = 1
-            ContentType = Formula
+            RangeText = Formula
             Do While ParenDepth > 0
                 ScanChar = Mid(Formula, ScanPos, 1)
                 If ScanChar = "(" Then ParenDepth = ParenDepth + 1
                 If ScanChar = ")" Then ParenDepth = ParenDepth - 1
                 If ScanChar = ValueModule.DefaultCode And ParenDepth = 1 Then SeparatorCount = SeparatorCount + 1
-                ' ParseIntervalBounds adds ChecksumSeed to the count and returns in StatusCode
+                ' ParseIntervalBounds adds RangeSpan to the count and returns in RangeEndPos
                 ' where to resume. The -1 offsets the increment below.
                 If ScanChar = "|" And ParenDepth = 1 Then
-                    Checksum = ScanPos
-                    FormulaHelpers.ParseIntervalBounds(ContentType, ColumnLimit, Checksum, ChecksumSeed, HeaderOffset, HeaderSize, StatusFlags, StatusCode, _errorMessage)
+                    MarkerPos = ScanPos
+                    FormulaHelpers.ParseIntervalBounds(RangeText, ColumnLimit, MarkerPos, RangeSpan, RangeFirst, RangeLast, RangeCommaPos, RangeEndPos, _errorMessage)
                     If _errorMessage > "" Then Exit Sub
-                    SeparatorCount = SeparatorCount + ChecksumSeed
-                    ScanPos = StatusCode - 1
+                    SeparatorCount = SeparatorCount + RangeSpan
+                    ScanPos = RangeEndPos - 1
                 End If
                 ScanPos = ScanPos + 1
             Loop

@@ -121,19 +121,19 @@ Namespace Charting
         Private ItemIndex As Integer
         Private ResourceName As String
         Private ResourceVersion As Integer
-        Private StatusCode As Integer
-        Private StatusFlags As Integer
-        Private HeaderSize As Integer
-        Private HeaderOffset As Integer
-        Private Checksum As Integer
-        Private ChecksumSeed As Integer
-        Private ContentType As String
+        Private RangeEndPos As Integer
+        Private RangeCommaPos As Integer
+        Private RangeLast As Integer
+        Private RangeFirst As Integer
+        Private MarkerPos As Integer
+        Private RangeSpan As Integer
+        Private RangeText As String
         Private TokenKind As String
         Private CurrentToken As String
-        Private ByteCount As Integer
+        Private LookupIndex As Integer
         Private NextValueSlot As Integer
-        Private StreamLength As Integer
-        Private StreamFlags As Integer
+        Private ColumnRefCount As Integer
+        Private LookupCount As Integer
         Private AlignmentPadding As Integer
         Private TableCount As Integer
         Private TableIndex As Integer
