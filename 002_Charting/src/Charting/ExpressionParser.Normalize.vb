@@ -11,7 +11,7 @@ Partial Friend NotInheritable Class ExpressionParser
         Dim partCount As Integer
 		
 		
-		' A prefix form must start the formula. Its last argument becomes ResourceName, and a
+		' A prefix form must start the formula. Its last argument becomes LagText, and a
 		' value of 1 or less falls back to the default.
 		If InStr(Formula, StringTable2.GetText(522613)) = 1 Or InStr(Formula, StringTable2.GetText(522622)) = 1 Or InStr(Formula, StringTable2.GetText(522631)) = 1 Then
 			
@@ -22,7 +22,7 @@ Partial Friend NotInheritable Class ExpressionParser
 			Else 
 				CurrentToken = StringTable2.GetText(313152)
 			End If 
-			ResourceName = StringTable2.GetText(28068)
+			LagText = StringTable2.GetText(28068)
 			_searchIndex = InStr(Formula, CurrentToken)
 			ItemCount = InStr(_searchIndex, Formula, StringTable2.GetText(37187))
 			' this is added for invalid position
@@ -36,12 +36,12 @@ Partial Friend NotInheritable Class ExpressionParser
             partCount = LineParser.GetColumnCount(OwnerName, ValueModule.DefaultCode, parts)
 			If partCount = 2 Then
 				Formula = CurrentToken & StringTable2.GetText(37187) & parts(1) & StringTable2.GetText(36886)
-				ResourceName = parts(2)
+				LagText = parts(2)
 			Else
 				_errorMessage = StringTable2.GetText(522767) & CurrentToken & StringTable2.GetText(522812)
 				Return
 			End If
-			If MathHelper.ParseIntegerPart(ResourceName) <= 1.0# Then ResourceName = StringTable2.GetText(28068)
+			If MathHelper.ParseIntegerPart(LagText) <= 1.0# Then LagText = StringTable2.GetText(28068)
 		End If 
 		
         ' _searchIndex is a shared field that is reused as the loop counter throughout this
@@ -52,8 +52,8 @@ Partial Friend NotInheritable Class ExpressionParser
                 If InStr(Formula, OwnerName) > 0 Then
                     ' FillCount is only ever set here, never cleared.
                     If ReportSettings.Functions(_searchIndex).ArgumentCount >= 2 Then FillCount = 1
-                    Tag = StringTable2.GetText(521985) & LCase(OwnerName)
-                    Formula = FormatHelpers.ReplaceText(Formula, OwnerName, Tag)
+                    TaggedName = StringTable2.GetText(521985) & LCase(OwnerName)
+                    Formula = FormatHelpers.ReplaceText(Formula, OwnerName, TaggedName)
 				End If
 			End If 
 		Next _searchIndex
@@ -90,24 +90,24 @@ Partial Friend NotInheritable Class ExpressionParser
 		
 		' angle sexagesimal conversion
 		While InStr(Formula, StringTable2.GetText(522938))
-			MinorVersion = InStr(Formula, StringTable2.GetText(522938))
-			ItemIndex = Len(Formula)
+			AngleStart = InStr(Formula, StringTable2.GetText(522938))
+			FormulaLength = Len(Formula)
 			ParenDepth = 0
-			License = ""
-			For _searchIndex = MinorVersion To ItemIndex
-				License = License & Mid(Formula, _searchIndex, 1)
+			AngleText = ""
+			For _searchIndex = AngleStart To FormulaLength
+				AngleText = AngleText & Mid(Formula, _searchIndex, 1)
 				If Mid(Formula, _searchIndex, 1) = StringTable2.GetText(37187) Then
 					ParenDepth = ParenDepth + 1
 				ElseIf Mid(Formula, _searchIndex, 1) = StringTable2.GetText(36886) Then
 					ParenDepth = ParenDepth - 1
 					If ParenDepth = 0 Then
-						_searchIndex = ItemIndex
-						Author = FormatHelpers.ReplaceText(License, StringTable2.GetText(522938), StringTable2.GetText(522947))
+						_searchIndex = FormulaLength
+						AngleReplacement = FormatHelpers.ReplaceText(AngleText, StringTable2.GetText(522938), StringTable2.GetText(522947))
 					End If 
 				End If 
 			Next _searchIndex
-			Author = StringTable2.GetText(37187) & Author & StringTable2.GetText(36886)
-            Formula = FormatHelpers.ReplaceText(Formula, License, Author)
+			AngleReplacement = StringTable2.GetText(37187) & AngleReplacement & StringTable2.GetText(36886)
+            Formula = FormatHelpers.ReplaceText(Formula, AngleText, AngleReplacement)
 		End While 
 		
 		' The temporary 522947 markers are turned back into 522938 only after the loop, so the
@@ -121,14 +121,14 @@ Partial Friend NotInheritable Class ExpressionParser
 			ReDim Weights(ColumnLimit)
 		End If 
         Formula = FormatHelpers.ReplaceText(Formula, StringTable2.GetText(522965), StringTable2.GetText(521985))
-		ItemIndex = Len(Formula)
+		FormulaLength = Len(Formula)
         FormulaPos = 1
         Do 'Find ( that are not inside functions
             ' Lower-cases the run of A-Z (65-90, +32) after each 521985 marker. FormulaPos + 1 moves
             ' the search past this marker.
             FormulaPos = InStr(FormulaPos, Formula, StringTable2.GetText(521985))
 			If FormulaPos > 0 Then
-                For _searchIndex = FormulaPos + 1 To ItemIndex
+                For _searchIndex = FormulaPos + 1 To FormulaLength
                     ItemCount = Asc(Mid(Formula, _searchIndex, 1))
                     If 65 <= ItemCount And ItemCount <= 90 Then
                         Mid(Formula, _searchIndex, 1) = Chr(ItemCount + 32)
@@ -138,31 +138,31 @@ Partial Friend NotInheritable Class ExpressionParser
                 Next _searchIndex
                 FormulaPos = FormulaPos + 1
             End If
-        Loop Until FormulaPos = 0 Or FormulaPos >= ItemIndex
+        Loop Until FormulaPos = 0 Or FormulaPos >= FormulaLength
 		Comment = StringTable2.GetText(522892) & ValueModule.DefaultCode & StringTable2.GetText(522970)
 		Description = StringTable2.GetText(171998) & ReportSettings.Separator & StringTable2.GetText(518331)
-		ItemIndex = Len(Formula)
-		ExpiryDays = 0
-		If ItemIndex > 2 Then 'Get positions of sqr,log,exp etc:  
+		FormulaLength = Len(Formula)
+		FirstMarkSeen = 0
+		If FormulaLength > 2 Then 'Get positions of sqr,log,exp etc:  
 			FormulaPos = 1
 			Do 
 				TokenText = Mid(Formula, FormulaPos, 1)
 				NextChar = Mid(Formula, FormulaPos + 1, 1)
-				CounterValue = 0
-				' CounterValue 1 means the formula opens with a function character, and 2 means a
+				FunctionStartKind = 0
+				' FunctionStartKind 1 means the formula opens with a function character, and 2 means a
 				' Comment character followed by one. A second 171998 ends the scan.
-				If FormulaPos = 1 And InStr(Description, TokenText) > 0 Then CounterValue = 1
-				If InStr(Comment, TokenText) > 0 And InStr(Description, NextChar) > 0 Then CounterValue = 2
-				If CounterValue > 0 Then ' function found
-					For _searchIndex = FormulaPos + 1 To ItemIndex
+				If FormulaPos = 1 And InStr(Description, TokenText) > 0 Then FunctionStartKind = 1
+				If InStr(Comment, TokenText) > 0 And InStr(Description, NextChar) > 0 Then FunctionStartKind = 2
+				If FunctionStartKind > 0 Then ' function found
+					For _searchIndex = FormulaPos + 1 To FormulaLength
 						TokenText = Mid(Formula, _searchIndex, 1)
 						If InStr(Description, TokenText) > 0 Then
 							If TokenText = StringTable2.GetText(171998) Then
-								If ExpiryDays = 0 Then
-									ExpiryDays = 1
+								If FirstMarkSeen = 0 Then
+									FirstMarkSeen = 1
 									FormulaPos = FormulaPos + 1
 								Else 
-									ExpiryDays = 0
+									FirstMarkSeen = 0
 									Exit For 
 								End If 
 							Else 
@@ -182,7 +182,7 @@ Partial Friend NotInheritable Class ExpressionParser
 				Else 
 					FormulaPos = FormulaPos + 1
 				End If 
-			Loop Until FormulaPos >= ItemIndex
+			Loop Until FormulaPos >= FormulaLength
 		End If 
 		UsedVarCount = 0
 		UsedVarCapacity = 1
@@ -245,7 +245,7 @@ Partial Friend NotInheritable Class ExpressionParser
         End If
         Formula = UCase(Formula)
 
-        ItemIndex = Len(Formula)
+        FormulaLength = Len(Formula)
 		TokenIndex = 0
         FormulaPos = 1
 
@@ -253,7 +253,7 @@ Partial Friend NotInheritable Class ExpressionParser
         Dim operatorChars As String
         operandChars = ReportSettings.Separator & StringTable2.GetText(523021)
 		operatorChars = ValueModule.DefaultCode & StringTable2.GetText(522970)
-		Do While FormulaPos <= ItemIndex And _errorMessage = ""
+		Do While FormulaPos <= FormulaLength And _errorMessage = ""
             TokenText = Mid(Formula, FormulaPos, 1)
             If TokenText = StringTable2.GetText(521985) Then
                 hasFunction = True
@@ -266,7 +266,7 @@ Partial Friend NotInheritable Class ExpressionParser
                 LastColumnText = ""
                 ' The chars after the 498776 marker build the first index. After one 318739 they
                 ' build the second. A second 318739 gives message 491.
-                Do While InStr(StringTable2.GetText(523046), NextChar) > 0 And FormulaPos <= ItemIndex
+                Do While InStr(StringTable2.GetText(523046), NextChar) > 0 And FormulaPos <= FormulaLength
                     FormulaPos = FormulaPos + 1
                     TokenText = TokenText & NextChar
                     If InStr(StringTable2.GetText(522991), NextChar) = 0 Then

@@ -181,7 +181,7 @@ Partial Friend NotInheritable Class ExpressionParser
 
     Private Sub ShiftValuesForward() 'LAG_
 
-        LagLength = CInt(MathHelper.ParseIntegerPart(ResourceName))
+        LagLength = CInt(MathHelper.ParseIntegerPart(LagText))
 
         ' The shift must leave at least one row of data.
         If LagLength > RangeRowCount - 1 Then
@@ -203,7 +203,7 @@ Partial Friend NotInheritable Class ExpressionParser
 
 
     Private Sub ShiftValuesBackward() 'LEAD_
-        LagLength = CInt(MathHelper.ParseIntegerPart(ResourceName))
+        LagLength = CInt(MathHelper.ParseIntegerPart(LagText))
 
         If LagLength > RangeRowCount - 1 Then
             _errorMessage = ReportSettings.Messages(547)
@@ -224,7 +224,7 @@ Partial Friend NotInheritable Class ExpressionParser
 
 
     Private Sub ComputeWindowAverage()
-        LagLength = CInt(MathHelper.ParseIntegerPart(ResourceName))
+        LagLength = CInt(MathHelper.ParseIntegerPart(LagText))
 
         If LagLength > RangeRowCount - 1 Then
             _errorMessage = ReportSettings.Messages(547)

@@ -104,22 +104,22 @@ Namespace Charting
         Private VarNumber As Integer
         Private FilledRowCount As Integer
         Private UsedVarCapacity As Integer
-        Private CounterValue As Integer
+        Private FunctionStartKind As Integer
         Private NextChar As String
         Private TokenText As String
-        Private ExpiryDays As Integer
+        Private FirstMarkSeen As Integer
         Private Description As String
         Private Comment As String
         Private FormulaPos As Integer
-        Private Author As String
-        Private License As String
+        Private AngleReplacement As String
+        Private AngleText As String
         Private ParenDepth As Integer
-        Private MinorVersion As Integer
-        Private Tag As String
+        Private AngleStart As Integer
+        Private TaggedName As String
         Private LinkCount As Integer
         Private ItemCount As Integer
-        Private ItemIndex As Integer
-        Private ResourceName As String
+        Private FormulaLength As Integer
+        Private LagText As String
         Private ResourceVersion As Integer
         Private RangeEndPos As Integer
         Private RangeCommaPos As Integer
