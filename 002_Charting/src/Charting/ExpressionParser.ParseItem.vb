@@ -5,37 +5,37 @@ Namespace Charting
 #Region "Other Procedures"
 
         ''' <summary>
-        ''' Parses one stored line held in FooterText into PrimaryRecords(ColumnCount). Failures are
+        ''' Parses one stored line held in ConditionText into Conditions(ConditionIndex). Failures are
         ''' reported only through _errorMessage, so callers must check it after the call.
         ''' </summary>
         Private Sub ParseItem()
             ' This procedure extracts the information we need from the field.
-            FooterText = Trim(Mid(FooterText, 2, Len(FooterText) - 2))
+            ConditionText = Trim(Mid(ConditionText, 2, Len(ConditionText) - 2))
 
-            If InStr(FooterText, StringTable2.GetText(36886)) > 0 Then
+            If InStr(ConditionText, StringTable2.GetText(36886)) > 0 Then
                 _errorMessage = ReportSettings.Messages(515)
                 Exit Sub
             End If
 
-            If InStr(FooterText, StringTable2.GetText(37187)) > 0 Then
+            If InStr(ConditionText, StringTable2.GetText(37187)) > 0 Then
                 _errorMessage = ReportSettings.Messages(516)
                 Exit Sub
             End If
 
-            OffsetX = InStr(FooterText, StringTable2.GetText(180058))
+            OffsetX = InStr(ConditionText, StringTable2.GetText(180058))
             ' A separator that is missing (0) or in the first position (1) leaves nothing on the
             ' left-hand side.
             If OffsetX <= 1 Then
-                _errorMessage = ReportSettings.Messages(517) & FooterText
+                _errorMessage = ReportSettings.Messages(517) & ConditionText
                 Exit Sub
             End If
             ' Everything after the character at OffsetX becomes the right-hand side.
-            TargetPath = Trim(Right(FooterText, Len(FooterText) - OffsetX))
+            TargetPath = Trim(Right(ConditionText, Len(ConditionText) - OffsetX))
 
             'Act depending on what type of data or command is on the right-hand side.
             If TargetPath = StringTable2.GetText(172067) Then
 
-                PrimaryRecords(ColumnCount).VarType = 3
+                Conditions(ConditionIndex).VarType = 3
 
             Else
                 If Left(TargetPath, 1) <> StringTable2.GetText(498776) Then 'Else, check if it is the name of a column
@@ -56,7 +56,7 @@ Namespace Charting
                 End If
 
                 If TargetPath = StringTable2.GetText(172067) Then
-                    PrimaryRecords(ColumnCount).VarType = 3
+                    Conditions(ConditionIndex).VarType = 3
                 ElseIf Left(TargetPath, 1) = StringTable2.GetText(498776) Then
                     'This is a column, so get the column number.
                     StartIndex = Len(TargetPath)
@@ -70,8 +70,8 @@ Namespace Charting
                         _errorMessage = ReportSettings.Messages(519) & StringTable2.GetText(50052) & TargetPath
                         Exit Sub
                     End If
-                    PrimaryRecords(ColumnCount).NewValue = FirstColumn
-                    PrimaryRecords(ColumnCount).VarType = 2
+                    Conditions(ConditionIndex).NewValue = FirstColumn
+                    Conditions(ConditionIndex).VarType = 2
                     ' Every column reference adds an entry to ExtraValues starting at index 1, so
                     ' element 0 stays unused.
                     RowCount += 1
@@ -85,18 +85,18 @@ Namespace Charting
                         _errorMessage = ReportSettings.Messages(520) & StringTable2.GetText(50052) & TargetPath
                         Exit Sub
                     End If
-                    PrimaryRecords(ColumnCount).NewValue = KeyNames(CInt(MathHelper.ParseIntegerPart(Mid(TargetPath, 2, 3))))
+                    Conditions(ConditionIndex).NewValue = KeyNames(CInt(MathHelper.ParseIntegerPart(Mid(TargetPath, 2, 3))))
                     ' An empty key name gets the same VarType (3) as the first comparison above.
-                    If PrimaryRecords(ColumnCount).NewValue = "" Then
-                        PrimaryRecords(ColumnCount).VarType = 3
+                    If Conditions(ConditionIndex).NewValue = "" Then
+                        Conditions(ConditionIndex).VarType = 3
 
                     Else
-                        PrimaryRecords(ColumnCount).VarType = 1
+                        Conditions(ConditionIndex).VarType = 1
                     End If
                     'This is numeric
                 ElseIf InStr(StringTable2.GetText(523403) & ReportSettings.Separator & StringTable2.GetText(523408), Left(Trim(TargetPath), 1)) > 0 Then
-                    PrimaryRecords(ColumnCount).NewValue = MathHelper.ReadDouble(TargetPath)
-                    PrimaryRecords(ColumnCount).VarType = 0
+                    Conditions(ConditionIndex).NewValue = MathHelper.ReadDouble(TargetPath)
+                    Conditions(ConditionIndex).VarType = 0
                     'We assume the rest is in error.
                 ElseIf Len(TargetPath) <= 1 Then 'Error
                     _errorMessage = ReportSettings.Messages(520) & StringTable2.GetText(50052) & TargetPath
@@ -106,14 +106,14 @@ Namespace Charting
             End If
 
             'Now we will see if there are possible operations
-            LabelText = Trim(Left(FooterText, OffsetX - 1))
+            LabelText = Trim(Left(ConditionText, OffsetX - 1))
 
             If UCase(LabelText) = StringTable2.GetText(523429) Then
-                PrimaryRecords(ColumnCount).SelCri = 1
-                PrimaryRecords(ColumnCount).CriArray(1) = 2
+                Conditions(ConditionIndex).SelCri = 1
+                Conditions(ConditionIndex).CriArray(1) = 2
             ElseIf UCase(LabelText) = StringTable2.GetText(185264) Then
-                PrimaryRecords(ColumnCount).SelCri = 1
-                PrimaryRecords(ColumnCount).CriArray(1) = 3
+                Conditions(ConditionIndex).SelCri = 1
+                Conditions(ConditionIndex).CriArray(1) = 3
             Else
                 ' Only the first occurrence is used, so in "a-b-c" the left term is "a" and the
                 ' right term is "b-c".
@@ -122,7 +122,7 @@ Namespace Charting
                     _errorMessage = ReportSettings.Messages(520)
                     Exit Sub
                 ElseIf MaxItems > 0 And MaxItems <> 1 And MaxItems <> Len(LabelText) Then 'we have formula!
-                    PrimaryRecords(ColumnCount).SelCri = 2
+                    Conditions(ConditionIndex).SelCri = 2
                     TitleText = Trim(Left(LabelText, MaxItems - 1))
                     RetryLimit = 1
                     ParseSegment()
@@ -132,7 +132,7 @@ Namespace Charting
                     ParseSegment()
                     If Len(_errorMessage) > 0 Then Exit Sub
                 Else
-                    PrimaryRecords(ColumnCount).SelCri = 1
+                    Conditions(ConditionIndex).SelCri = 1
                     ' With no operator, the whole text is the single term.
                     If MaxItems = 0 Then
                         TitleText = Trim(LabelText)
@@ -146,10 +146,10 @@ Namespace Charting
                         If Len(_errorMessage) > 0 Then Exit Sub
                         ' A leading operator gives 4 for a numeric term (CriArray 0) and 6
                         ' otherwise.
-                        If PrimaryRecords(ColumnCount).CriArray(1) = 0 Then
-                            PrimaryRecords(ColumnCount).CriArray(1) = 4
+                        If Conditions(ConditionIndex).CriArray(1) = 0 Then
+                            Conditions(ConditionIndex).CriArray(1) = 4
                         Else
-                            PrimaryRecords(ColumnCount).CriArray(1) = 6
+                            Conditions(ConditionIndex).CriArray(1) = 6
                         End If
                     Else
                         ' This branch is reached only when the operator is the last character. It
@@ -158,10 +158,10 @@ Namespace Charting
                         RetryLimit = 1
                         ParseSegment()
                         If Len(_errorMessage) > 0 Then Exit Sub
-                        If PrimaryRecords(ColumnCount).CriArray(1) = 0 Then
-                            PrimaryRecords(ColumnCount).CriArray(1) = 5
+                        If Conditions(ConditionIndex).CriArray(1) = 0 Then
+                            Conditions(ConditionIndex).CriArray(1) = 5
                         Else
-                            PrimaryRecords(ColumnCount).CriArray(1) = 7
+                            Conditions(ConditionIndex).CriArray(1) = 7
                         End If
                     End If
                 End If
@@ -179,11 +179,11 @@ Namespace Charting
                     _errorMessage = ReportSettings.Messages(522)
                     Exit Sub
                 End If
-                PrimaryRecords(ColumnCount).ValArray(RetryLimit) = KeyNames(CInt(MathHelper.ParseIntegerPart(Mid(TitleText, 2, 3))))
-                PrimaryRecords(ColumnCount).CriArray(RetryLimit) = 1
+                Conditions(ConditionIndex).ValArray(RetryLimit) = KeyNames(CInt(MathHelper.ParseIntegerPart(Mid(TitleText, 2, 3))))
+                Conditions(ConditionIndex).CriArray(RetryLimit) = 1
             ElseIf InStr(StringTable2.GetText(523403) & ReportSettings.Separator & StringTable2.GetText(523408), Left(Trim(TitleText), 1)) > 0 Then
-                PrimaryRecords(ColumnCount).CriArray(RetryLimit) = 0
-                PrimaryRecords(ColumnCount).ValArray(RetryLimit) = MathHelper.ReadDouble(TitleText)
+                Conditions(ConditionIndex).CriArray(RetryLimit) = 0
+                Conditions(ConditionIndex).ValArray(RetryLimit) = MathHelper.ReadDouble(TitleText)
             Else
                 ' Empty text is accepted as an empty non-numeric term. Any other unrecognised text
                 ' is an error.
@@ -191,8 +191,8 @@ Namespace Charting
                     _errorMessage = ReportSettings.Messages(520) & StringTable2.GetText(50052) & TitleText
                     Exit Sub
                 End If
-                PrimaryRecords(ColumnCount).CriArray(RetryLimit) = 1
-                PrimaryRecords(ColumnCount).ValArray(RetryLimit) = ""
+                Conditions(ConditionIndex).CriArray(RetryLimit) = 1
+                Conditions(ConditionIndex).ValArray(RetryLimit) = ""
             End If
         End Sub
 

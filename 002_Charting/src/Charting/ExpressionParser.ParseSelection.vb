@@ -11,34 +11,34 @@ Namespace Charting
             ' raises an error.
             FormulaAsTyped = Right(FormulaAsTyped, Len(FormulaAsTyped) - 7)
             FormulaAsTyped = Trim(Left(FormulaAsTyped, Len(FormulaAsTyped) - 1))
-            BorderWidth = InStr(FormulaAsTyped, ValueModule.Separator)
+            SeparatorPos = InStr(FormulaAsTyped, ValueModule.Separator)
             ' A result of 0 means there is no separator, and 1 means nothing comes before it.
             ' Either way no source name exists.
-            If BorderWidth < 2 Then
+            If SeparatorPos < 2 Then
                 _errorMessage = ReportSettings.Messages(508)
                 Exit Sub
             Else
-                ConfigPath = Trim(UCase(Left(FormulaAsTyped, BorderWidth - 1)))
-                Call FormatHelpers.AssignStringCode(ConfigPath, StringTable2.GetText(50052))
-                ReDim ValueBuffer(1)
-                Call FormulaHelpers.ParseFormulaTokens(ConfigPath, SliceIndex, ValueBuffer, ColumnLimit, _errorMessage)
+                ListText = Trim(UCase(Left(FormulaAsTyped, SeparatorPos - 1)))
+                Call FormatHelpers.AssignStringCode(ListText, StringTable2.GetText(50052))
+                ReDim ListVars(1)
+                Call FormulaHelpers.ParseFormulaTokens(ListText, ListVarCount, ListVars, ColumnLimit, _errorMessage)
                 ' Exactly one source column must be named. A list of columns, or none, is
                 ' rejected.
-                If SliceIndex <> 1 Then
-                    _errorMessage = ReportSettings.Messages(509) + StringTable2.GetText(50052) + ConfigPath
+                If ListVarCount <> 1 Then
+                    _errorMessage = ReportSettings.Messages(509) + StringTable2.GetText(50052) + ListText
                     Exit Sub
                 End If
-                ValueBuffer(1).InternalType = BRAVATRO.Enums._InternalType.Text
+                ListVars(1).InternalType = BRAVATRO.Enums._InternalType.Text
                 'Last non blank character
-                CellPadding = Len(FormulaAsTyped)
+                ArgumentsLength = Len(FormulaAsTyped)
                 ' The separator is the last character, so no conditions follow it.
-                If CellPadding = BorderWidth Then
+                If ArgumentsLength = SeparatorPos Then
                     _errorMessage = ReportSettings.Messages(510)
                     Exit Sub
                 End If
 
                 'Remove function name: leaving only the parameters
-                FormulaAsTyped = Trim(Right(FormulaAsTyped, CellPadding - BorderWidth))
+                FormulaAsTyped = Trim(Right(FormulaAsTyped, ArgumentsLength - SeparatorPos))
                 ' Wraps the list only when both ends lack the delimiters. If just one end is
                 ' present, the list is left as it is and the count check below rejects it.
                 If Not Left(FormulaAsTyped, 1) = StringTable2.GetText(37187) And Not Right(FormulaAsTyped, 1) = StringTable2.GetText(36886) Then
@@ -46,11 +46,11 @@ Namespace Charting
                 End If
                 FormulaAsTyped = Replace(FormulaAsTyped, ValueModule.DefaultCode, StringTable2.GetText(523327))
                 Call FormatHelpers.find_char_pos(FormulaAsTyped, StringTable2.GetText(180058), TableIndex)
-                Call FormatHelpers.find_char_pos(FormulaAsTyped, StringTable2.GetText(37187), CellSpacing)
+                Call FormatHelpers.find_char_pos(FormulaAsTyped, StringTable2.GetText(37187), ConditionCount)
                 Call FormatHelpers.find_char_pos(FormulaAsTyped, StringTable2.GetText(36886), ItemCount)
                 ' The counts of the three markers must agree, and that shared count becomes the
                 ' number of conditions.
-                If CellSpacing <> ItemCount Then
+                If ConditionCount <> ItemCount Then
                     _errorMessage = ReportSettings.Messages(511)
                     Exit Sub
                 Else
@@ -58,28 +58,28 @@ Namespace Charting
                         _errorMessage = ReportSettings.Messages(512)
                         Exit Sub
                     Else
-                        If CellSpacing <= 0 Then
+                        If ConditionCount <= 0 Then
                             _errorMessage = ReportSettings.Messages(513)
                             Exit Sub
                         Else
-                            ReDim PrimaryRecords(CellSpacing)
-                            Call FormulaHelpers.InitConditions(CellSpacing, PrimaryRecords)
+                            ReDim Conditions(ConditionCount)
+                            Call FormulaHelpers.InitConditions(ConditionCount, Conditions)
                             RowCount = 0
-                            For ColumnCount = 1 To CellSpacing
-                                HeaderHeight = InStr(FormulaAsTyped, StringTable2.GetText(36886))
+                            For ConditionIndex = 1 To ConditionCount
+                                ConditionEnd = InStr(FormulaAsTyped, StringTable2.GetText(36886))
                                 ' Each condition runs up to the first closing text. At least two
                                 ' characters must come before that, so an empty condition is
                                 ' rejected.
-                                If HeaderHeight > 2 Then
-                                    FooterText = Left(FormulaAsTyped, HeaderHeight)
+                                If ConditionEnd > 2 Then
+                                    ConditionText = Left(FormulaAsTyped, ConditionEnd)
                                     Call ParseItem()
                                     If Len(_errorMessage) > 0 Then Exit Sub
-                                    If ColumnCount < CellSpacing Then FormulaAsTyped = Trim(Right(FormulaAsTyped, Len(FormulaAsTyped) - HeaderHeight))
+                                    If ConditionIndex < ConditionCount Then FormulaAsTyped = Trim(Right(FormulaAsTyped, Len(FormulaAsTyped) - ConditionEnd))
                                 Else
                                     _errorMessage = ReportSettings.Messages(514) + StringTable2.GetText(50052) + FormulaAsTyped
                                     Exit Sub
                                 End If
-                            Next ColumnCount
+                            Next ConditionIndex
                         End If
                     End If
                 End If
@@ -88,11 +88,11 @@ Namespace Charting
                 ' written.
                 If QuietMode Then
 
-                    UsedVarCount = SliceIndex
+                    UsedVarCount = ListVarCount
 
                     ReDim UsedVarNumbers(UsedVarCount)
                     For _searchIndex = 1 To UsedVarCount
-                        UsedVarNumbers(_searchIndex) = ValueBuffer(_searchIndex).VarNo
+                        UsedVarNumbers(_searchIndex) = ListVars(_searchIndex).VarNo
                     Next _searchIndex
 
                 Else
@@ -103,7 +103,7 @@ Namespace Charting
                     ' part in the minimum below and get loaded for every row.
                     RowCount += 1
                     ReDim Preserve ExtraValues(RowCount)
-                    ExtraValues(RowCount) = ValueBuffer(1)
+                    ExtraValues(RowCount) = ListVars(1)
                     FilledRowCount = RangeRowCount
 
                     ' Indexed by VarNo, so no column number used here may exceed ColumnLimit.
@@ -137,7 +137,7 @@ Namespace Charting
                             ' comparison.
                             If TableIndex > FilledRowCount Or ExtraValues(PageWidth).IsMissing Then DeferredList(ExtraValues(PageWidth).VarNo) = -1.7E+308
                         Next PageWidth
-                        BottomMargin = ValueBuffer(1).VarNo
+                        BottomMargin = ListVars(1).VarNo
                         DefaultValue = DeferredList(BottomMargin)
                         ' CInt of a Boolean gives -1 or 0. The test "If Not RightMargin" relies on
                         ' exactly those two values.
@@ -162,30 +162,30 @@ Namespace Charting
                         ' This is the fallback for a present value. A case-2 condition replaces it
                         ' and keeps scanning, so it only applies when no later condition matches.
                         PendingRequest = DeferredList(BottomMargin)
-                        For TimeoutSeconds = 1 To CellSpacing
+                        For LoopIndex = 1 To ConditionCount
                             LeftMargin = 0
                             OffsetY = 0
                             ' A single-criterion condition tests equality, missing, or one bound.
                             ' Other conditions test a range with both ends inclusive.
-                            If PrimaryRecords(TimeoutSeconds).SelCri = 1 Then
+                            If Conditions(LoopIndex).SelCri = 1 Then
 
-                                Select Case PrimaryRecords(TimeoutSeconds).CriArray(1)
+                                Select Case Conditions(LoopIndex).CriArray(1)
                                     Case 0
                                         ' Continue For skips this condition and leaves the match
                                         ' flags at 0.
                                         If (RightMargin And TopMargin) = 0 Then Continue For
-                                        If PrimaryRecords(TimeoutSeconds).ValArray(1) = MathHelper.ReadDouble(DefaultValue) Then LeftMargin = 1 : OffsetY = 1
+                                        If Conditions(LoopIndex).ValArray(1) = MathHelper.ReadDouble(DefaultValue) Then LeftMargin = 1 : OffsetY = 1
                                     Case 1
                                         If TopMargin = 0 Then Continue For
-                                        If PrimaryRecords(TimeoutSeconds).ValArray(1) = DefaultValue Then LeftMargin = 1 : OffsetY = 1
+                                        If Conditions(LoopIndex).ValArray(1) = DefaultValue Then LeftMargin = 1 : OffsetY = 1
                                     Case 2
-                                        Select Case PrimaryRecords(TimeoutSeconds).VarType
+                                        Select Case Conditions(LoopIndex).VarType
                                             Case 0
-                                                PendingRequest = PrimaryRecords(TimeoutSeconds).NewValue
+                                                PendingRequest = Conditions(LoopIndex).NewValue
                                             Case 1
-                                                PendingRequest = PrimaryRecords(TimeoutSeconds).NewValue
+                                                PendingRequest = Conditions(LoopIndex).NewValue
                                             Case 2
-                                                PendingRequest = DeferredList(CInt(PrimaryRecords(TimeoutSeconds).NewValue))
+                                                PendingRequest = DeferredList(CInt(Conditions(LoopIndex).NewValue))
                                             Case Else
                                                 PendingRequest = -1.7E+308
                                         End Select
@@ -198,39 +198,39 @@ Namespace Charting
                                         End If
                                     Case 4 '<=
                                         If (RightMargin And TopMargin) = 0 Then Continue For
-                                        If DefaultValue <= PrimaryRecords(TimeoutSeconds).ValArray(1) Then LeftMargin = 1 : OffsetY = 1
+                                        If DefaultValue <= Conditions(LoopIndex).ValArray(1) Then LeftMargin = 1 : OffsetY = 1
                                     Case 5 '>=
                                         If (RightMargin And TopMargin) = 0 Then Continue For
-                                        If MathHelper.ReadDouble(DefaultValue) >= PrimaryRecords(TimeoutSeconds).ValArray(1) Then LeftMargin = 1 : OffsetY = 1
+                                        If MathHelper.ReadDouble(DefaultValue) >= Conditions(LoopIndex).ValArray(1) Then LeftMargin = 1 : OffsetY = 1
                                     Case 6 '<=
                                         If TopMargin = 0 Then Continue For
-                                        If MathHelper.ReadDouble(DefaultValue) <= PrimaryRecords(TimeoutSeconds).ValArray(1) Then LeftMargin = 1 : OffsetY = 1
+                                        If MathHelper.ReadDouble(DefaultValue) <= Conditions(LoopIndex).ValArray(1) Then LeftMargin = 1 : OffsetY = 1
                                     Case 7 '>=
                                         If TopMargin = 0 Then Continue For
-                                        If DefaultValue >= PrimaryRecords(TimeoutSeconds).ValArray(1) Then LeftMargin = 1 : OffsetY = 1
+                                        If DefaultValue >= Conditions(LoopIndex).ValArray(1) Then LeftMargin = 1 : OffsetY = 1
                                 End Select
                             Else
-                                Select Case PrimaryRecords(TimeoutSeconds).CriArray(1)
+                                Select Case Conditions(LoopIndex).CriArray(1)
                                     Case 0
                                         If (RightMargin And TopMargin) <> 0 Then
-                                            If PrimaryRecords(TimeoutSeconds).ValArray(1) <= MathHelper.ReadDouble(DefaultValue) Then LeftMargin = 1
+                                            If Conditions(LoopIndex).ValArray(1) <= MathHelper.ReadDouble(DefaultValue) Then LeftMargin = 1
                                         End If
                                     Case 1
                                         If TopMargin <> 0 Then
-                                            If PrimaryRecords(TimeoutSeconds).ValArray(1) <= DefaultValue Then LeftMargin = 1
+                                            If Conditions(LoopIndex).ValArray(1) <= DefaultValue Then LeftMargin = 1
                                         End If
                                     Case 3
                                         If DefaultValue = "" Then LeftMargin = 1
                                 End Select
 
-                                Select Case PrimaryRecords(TimeoutSeconds).CriArray(2)
+                                Select Case Conditions(LoopIndex).CriArray(2)
                                     Case 0
                                         If (RightMargin And TopMargin) <> 0 Then
-                                            If PrimaryRecords(TimeoutSeconds).ValArray(2) >= MathHelper.ReadDouble(DefaultValue) Then OffsetY = 1
+                                            If Conditions(LoopIndex).ValArray(2) >= MathHelper.ReadDouble(DefaultValue) Then OffsetY = 1
                                         End If
                                     Case 1
                                         If TopMargin <> 0 Then
-                                            If PrimaryRecords(TimeoutSeconds).ValArray(2) >= DefaultValue Then OffsetY = 1
+                                            If Conditions(LoopIndex).ValArray(2) >= DefaultValue Then OffsetY = 1
                                         End If
                                     Case 3
                                         If DefaultValue = "" Then OffsetY = 1
@@ -239,19 +239,19 @@ Namespace Charting
                             ' The first condition that matches wins. Later conditions are not
                             ' tested.
                             If OffsetY = 1 And LeftMargin = 1 Then
-                                Select Case PrimaryRecords(TimeoutSeconds).VarType
+                                Select Case Conditions(LoopIndex).VarType
                                     Case 0
-                                        ActiveContext = PrimaryRecords(TimeoutSeconds).NewValue
+                                        ActiveContext = Conditions(LoopIndex).NewValue
                                     Case 1
-                                        ActiveContext = PrimaryRecords(TimeoutSeconds).NewValue
+                                        ActiveContext = Conditions(LoopIndex).NewValue
                                     Case 2
-                                        ActiveContext = DeferredList(CInt(PrimaryRecords(TimeoutSeconds).NewValue))
+                                        ActiveContext = DeferredList(CInt(Conditions(LoopIndex).NewValue))
                                     Case Else
                                         ActiveContext = -1.7E+308
                                 End Select
                                 Exit For
                             End If
-                        Next TimeoutSeconds
+                        Next LoopIndex
                         ' After a full scan without a match, a missing value stays as the original
                         ' marker, and a present value takes the fallback.
                         If OffsetY = 0 Or LeftMargin = 0 Then

@@ -23,31 +23,31 @@ Partial Friend NotInheritable Class ExpressionParser
         If GroupIndex = 1 Then
             ' Takes the text after the prefix and leaves off the final character, e.g. length 20
             ' gives characters 8 to 19.
-            ConfigPath = Mid(Formula, 8, Generation - 8)
+            ListText = Mid(Formula, 8, Generation - 8)
         Else
-            ConfigPath = Mid(Formula, 9, Generation - 9)
+            ListText = Mid(Formula, 9, Generation - 9)
         End If
         ' At least three characters are needed: a mode digit, one separator and a name.
-        If Len(ConfigPath) < 3 Then
+        If Len(ListText) < 3 Then
             _errorMessage = ReportSettings.Messages(537) : Exit Sub
         End If
 
         ' The first character selects what is written: 0 the value, 1 the position in its block, 2
         ' the block number.
-        Coefficient = Int(MathHelper.ParseIntegerPart(Left(ConfigPath, 1)))
+        Coefficient = Int(MathHelper.ParseIntegerPart(Left(ListText, 1)))
         If Coefficient > 2 Or Coefficient < 0 Then
             _errorMessage = ReportSettings.Messages(538) : Exit Sub
         End If
         ' Drops the mode digit and the character after it.
-        ConfigPath = Right(ConfigPath, Len(ConfigPath) - 2)
-        FormulaHelpers.ParseFormulaTokens(ConfigPath, SliceIndex, ValueBuffer, ColumnLimit, _errorMessage)
+        ListText = Right(ListText, Len(ListText) - 2)
+        FormulaHelpers.ParseFormulaTokens(ListText, ListVarCount, ListVars, ColumnLimit, _errorMessage)
         If _errorMessage > "" Then Exit Sub
 
         'SET VARLIST IN LIST ORDER
         ReDim TertiaryValues(ColumnLimit)
         SliceCount = 0
         FormulaHelpers.MergeVarNumbers(SliceCount, TargetCount, SecondaryValues, TertiaryValues)
-        FormulaHelpers.MergeVarNumbers(SliceCount, SliceIndex, ValueBuffer, TertiaryValues)
+        FormulaHelpers.MergeVarNumbers(SliceCount, ListVarCount, ListVars, TertiaryValues)
 
         ReDim LastFilledRows(ColumnLimit)
         ' Starting at 2 leaves the first merged entry out of the row count.
@@ -63,7 +63,7 @@ Partial Friend NotInheritable Class ExpressionParser
         If FilledRowCount < 1 Then _errorMessage = ReportSettings.Messages(464) : Exit Sub
         ' The output length is rows times source columns, e.g. 500 × 3 = 1500, computed in Single
         ' so it is checked before the CInt below.
-        Bias = CSng(FilledRowCount) * CSng(SliceIndex)
+        Bias = CSng(FilledRowCount) * CSng(ListVarCount)
         If Bias > 32000 Then _errorMessage = ReportSettings.Messages(465) : Exit Sub
 
         'READ Data INTO 2-DIMENSIONAL ARRAY xxx(iobs,ivar)
@@ -73,23 +73,23 @@ Partial Friend NotInheritable Class ExpressionParser
 
         ' In this state only the source column numbers are recorded and no data is read.
         If QuietMode Then
-            UsedVarCount = SliceIndex : ReDim UsedVarNumbers(UsedVarCount)
+            UsedVarCount = ListVarCount : ReDim UsedVarNumbers(UsedVarCount)
             For _searchIndex = 1 To UsedVarCount
-                UsedVarNumbers(_searchIndex) = ValueBuffer(_searchIndex).VarNo
+                UsedVarNumbers(_searchIndex) = ListVars(_searchIndex).VarNo
             Next _searchIndex
             Exit Sub
         End If
 
         For TableIndex = 1 To FilledRowCount
             ExportHelpers.ApplyRowValues(TableIndex, SliceCount, TertiaryValues, TaggedObjects, TableCount)
-            For LineCount = 1 To SliceIndex
+            For LineCount = 1 To ListVarCount
                 If GroupIndex = 1 Then
                     ' Column-major order: each source column fills a block of FilledRowCount rows,
                     ' e.g. 4 rows, column 2, row 3 goes to 7.
-                    ObjectItems(TableIndex + (LineCount - 1) * FilledRowCount) = TaggedObjects(ValueBuffer(LineCount).VarNo)
+                    ObjectItems(TableIndex + (LineCount - 1) * FilledRowCount) = TaggedObjects(ListVars(LineCount).VarNo)
                 Else
                     ItemCount = ItemCount + 1
-                    ObjectItems(ItemCount) = TaggedObjects(ValueBuffer(LineCount).VarNo)
+                    ObjectItems(ItemCount) = TaggedObjects(ListVars(LineCount).VarNo)
                 End If
             Next LineCount
         Next TableIndex
@@ -103,7 +103,7 @@ Partial Friend NotInheritable Class ExpressionParser
                 ' gives 1,2,3,1,2,3 and 1,1,1,2,2,2.
                 If ScanIndex > FilledRowCount Then ScanIndex = 1 : ScanCount = 1 + ScanCount
             Else
-                If ScanIndex > SliceIndex Then ScanIndex = 1 : ScanCount = 1 + ScanCount
+                If ScanIndex > ListVarCount Then ScanIndex = 1 : ScanCount = 1 + ScanCount
             End If
             Select Case Coefficient
                 Case 0
@@ -136,45 +136,45 @@ Partial Friend NotInheritable Class ExpressionParser
         End If
         Generation = Len(Formula)
         If GroupIndex = 1 Then
-            ConfigPath = Mid(Formula, 10, Generation - 10)
+            ListText = Mid(Formula, 10, Generation - 10)
         Else
-            ConfigPath = Mid(Formula, 11, Generation - 11)
+            ListText = Mid(Formula, 11, Generation - 11)
         End If
 
         ' The separator must follow at least one character and must not be the last character.
-        LineCount = InStr(ConfigPath, ValueModule.DefaultCode)
+        LineCount = InStr(ListText, ValueModule.DefaultCode)
         If LineCount <= 1 Or _
-           LineCount = Len(ConfigPath) Then _errorMessage = ReportSettings.Messages(541) & StringTable2.GetText(50052) & Formula : Exit Sub
+           LineCount = Len(ListText) Then _errorMessage = ReportSettings.Messages(541) & StringTable2.GetText(50052) & Formula : Exit Sub
 
-        Elasticity = Int(MathHelper.ParseIntegerPart(Left(ConfigPath, LineCount - 1)))
+        Elasticity = Int(MathHelper.ParseIntegerPart(Left(ListText, LineCount - 1)))
         If Elasticity >= 1 And Elasticity <= 1000 Then
             ChunkCount = CInt(Elasticity)
         Else
             _errorMessage = ReportSettings.Messages(542) & StringTable2.GetText(50052) & Formula : Exit Sub
         End If
-        ConfigPath = Right(ConfigPath, Len(ConfigPath) - LineCount)
+        ListText = Right(ListText, Len(ListText) - LineCount)
 
-        LineCount = InStr(ConfigPath, ValueModule.DefaultCode)
+        LineCount = InStr(ListText, ValueModule.DefaultCode)
         If LineCount <= 1 Or _
-           LineCount = Len(ConfigPath) Then _errorMessage = ReportSettings.Messages(498) & StringTable2.GetText(50052) & Formula : Exit Sub
+           LineCount = Len(ListText) Then _errorMessage = ReportSettings.Messages(498) & StringTable2.GetText(50052) & Formula : Exit Sub
 
-        Elasticity = Int(MathHelper.ParseIntegerPart(Left(ConfigPath, LineCount - 1)))
+        Elasticity = Int(MathHelper.ParseIntegerPart(Left(ListText, LineCount - 1)))
         If Elasticity >= 1 And Elasticity <= 1000 Then
             ChunkSize = CInt(Elasticity)
         Else
             _errorMessage = ReportSettings.Messages(499) & StringTable2.GetText(50052) & Formula : Exit Sub
         End If
-        ConfigPath = Right(ConfigPath, Len(ConfigPath) - LineCount)
+        ListText = Right(ListText, Len(ListText) - LineCount)
 
-        FormulaHelpers.ParseFormulaTokens(ConfigPath, SliceIndex, ValueBuffer, ColumnLimit, _errorMessage)
+        FormulaHelpers.ParseFormulaTokens(ListText, ListVarCount, ListVars, ColumnLimit, _errorMessage)
         If _errorMessage > "" Then Exit Sub
 
         ' The target must be a single name.
-        If SliceIndex > 1 Then _errorMessage = ReportSettings.Messages(500) : Exit Sub 'New var list contains more than 1 name
+        If ListVarCount > 1 Then _errorMessage = ReportSettings.Messages(500) : Exit Sub 'New var list contains more than 1 name
 
         ReDim LastFilledRows(ColumnLimit)
-        For _searchIndex = 1 To SliceIndex
-            VarNumber = ValueBuffer(_searchIndex).VarNo
+        For _searchIndex = 1 To ListVarCount
+            VarNumber = ListVars(_searchIndex).VarNo
             LastFilledRows(VarNumber) = ExportHelpers.FindLastFilledRow(VarNumber, RowLimit)
             If _searchIndex = 1 Then
                 FilledRowCount = LastFilledRows(VarNumber)
@@ -184,11 +184,11 @@ Partial Friend NotInheritable Class ExpressionParser
         Next _searchIndex
 
         'PUT VARS INTO COLUMN ORDER
-        ValueBuffer(1).InternalType = BRAVATRO.Enums._InternalType.Text
+        ListVars(1).InternalType = BRAVATRO.Enums._InternalType.Text
         ReDim TertiaryValues(ColumnLimit)
         SliceCount = 0
         ReDim ObjectItems(FilledRowCount)
-        LineCount = ValueBuffer(1).VarNo
+        LineCount = ListVars(1).VarNo
         ScanCount = 0 : ScanIndex = 0
 
         ' ScanCount counts blocks of ChunkCount rows; with ChunkCount 3 and 7 rows it ends at 3,
@@ -200,7 +200,7 @@ Partial Friend NotInheritable Class ExpressionParser
             ElseIf ScanIndex = ChunkCount Then
                 ScanIndex = 0
             End If
-            ExportHelpers.ApplyRowValues(TableIndex, 1, ValueBuffer, TaggedObjects, TableCount)
+            ExportHelpers.ApplyRowValues(TableIndex, 1, ListVars, TaggedObjects, TableCount)
             ObjectItems(TableIndex) = TaggedObjects(LineCount)
         Next TableIndex
 

@@ -108,13 +108,13 @@ Partial Friend NotInheritable Class ExpressionParser
 
             ReDim ExtraValues(1)
 
-            For TimeoutSeconds = 1 To TargetCount
+            For LoopIndex = 1 To TargetCount
 
                 ' The source is read from the parsed variable, but the result goes to this
                 ' selected column, which is restored before writing back.
-                AlignmentPadding = SecondaryValues(TimeoutSeconds).VarNo
+                AlignmentPadding = SecondaryValues(LoopIndex).VarNo
                 'Reset the temporary result variable(procedure independent):
-                ExtraValues(1) = TertiaryValues(TimeoutSeconds)
+                ExtraValues(1) = TertiaryValues(LoopIndex)
                 Select Case ShiftAmount
 
                     ' These transforms move or rank values without arithmetic, so text columns are
@@ -169,7 +169,7 @@ Partial Friend NotInheritable Class ExpressionParser
 
                 Next TableIndex
 
-            Next TimeoutSeconds
+            Next LoopIndex
 
             ' The buffers are shrunk only after every variable has been processed.
             ReDim DeferredList(0)

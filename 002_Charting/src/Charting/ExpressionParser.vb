@@ -23,13 +23,13 @@ Namespace Charting
         Private BottomMargin As Integer
         Private PageWidth As Integer
         Private PageHeight As Integer
-        Private FooterText As String
-        Private HeaderHeight As Integer
-        Private ColumnCount As Integer
+        Private ConditionText As String
+        Private ConditionEnd As Integer
+        Private ConditionIndex As Integer
         Private RowCount As Integer
-        Private CellSpacing As Integer
-        Private CellPadding As Integer
-        Private BorderWidth As Integer
+        Private ConditionCount As Integer
+        Private ArgumentsLength As Integer
+        Private SeparatorPos As Integer
         Private BorderStyle As Integer
         Private Separator As String
         Private ZoomLevel As Integer
@@ -61,7 +61,7 @@ Namespace Charting
         Private ColorDepth As Integer
         Private BatchSize As Integer
         Private Density As Double
-        Private TimeoutSeconds As Integer
+        Private LoopIndex As Integer
         Private SourceVarCount As Integer
         Private ShiftAmount As Integer
         Private PaddingTop As Integer
@@ -76,9 +76,9 @@ Namespace Charting
         Private LineCount As Integer
         Private Bias As Double
         Private SliceCount As Integer
-        Private SliceIndex As Integer
+        Private ListVarCount As Integer
         Private Coefficient As Double
-        Private ConfigPath As String
+        Private ListText As String
         Private Generation As Integer
         Private ProfileName As String
         Private RetryCount As Integer
@@ -164,8 +164,8 @@ Namespace Charting
         ''' class assigns or ReDims it. Reading its Length or an element before then throws a
         ''' NullReferenceException.
         ''' </summary>
-        Private PrimaryRecords() As ImportSettings.Condition
-        Private ValueBuffer() As ValueModule.ValueType
+        Private Conditions() As ImportSettings.Condition
+        Private ListVars() As ValueModule.ValueType
         Private SecondaryValues() As ValueModule.ValueType
         Private TertiaryValues() As ValueModule.ValueType
         Private ExtraValues() As ValueModule.ValueType
@@ -192,7 +192,7 @@ Namespace Charting
         Private DeferredList() As Object
         Private DefaultValue As Object
         ''' <summary>
-        ''' This is a separate array from ValueBuffer. Assigning one array variable to another
+        ''' This is a separate array from ListVars. Assigning one array variable to another
         ''' shares the same instance rather than copying its elements.
         ''' </summary>
         Private ValueSnapshot() As ValueModule.ValueType
