@@ -124,47 +124,47 @@ Namespace Charting
 
                     ReDim ObjectItems(TargetCount)
                     ReDim DeferredList(ColumnLimit)
-                    PageHeight = SecondaryValues(1).VarNo
+                    TargetColumnNo = SecondaryValues(1).VarNo
                     For TableIndex = StartRow To EndRow
                         Call ExportHelpers.ApplyRowValues(TableIndex, RowCount, ExtraValues, TaggedObjects, TableCount)
 
                         ' Slot 0 holds the row index, so a NewValue of 0 in the column-reference
                         ' case copies the row number.
                         DeferredList(0) = TableIndex
-                        For PageWidth = 1 To RowCount
-                            DeferredList(ExtraValues(PageWidth).VarNo) = TaggedObjects(ExtraValues(PageWidth).VarNo)
+                        For ExtraIndex = 1 To RowCount
+                            DeferredList(ExtraValues(ExtraIndex).VarNo) = TaggedObjects(ExtraValues(ExtraIndex).VarNo)
                             ' -1.7E+308 is the missing-value marker used by every later
                             ' comparison.
-                            If TableIndex > FilledRowCount Or ExtraValues(PageWidth).IsMissing Then DeferredList(ExtraValues(PageWidth).VarNo) = -1.7E+308
-                        Next PageWidth
-                        BottomMargin = ListVars(1).VarNo
-                        DefaultValue = DeferredList(BottomMargin)
-                        ' CInt of a Boolean gives -1 or 0. The test "If Not RightMargin" relies on
+                            If TableIndex > FilledRowCount Or ExtraValues(ExtraIndex).IsMissing Then DeferredList(ExtraValues(ExtraIndex).VarNo) = -1.7E+308
+                        Next ExtraIndex
+                        SourceColumnNo = ListVars(1).VarNo
+                        SourceValue = DeferredList(SourceColumnNo)
+                        ' CInt of a Boolean gives -1 or 0. The test "If Not IsNumericValue" relies on
                         ' exactly those two values.
-                        RightMargin = CInt(IsNumeric(DefaultValue))
-                        ' TopMargin is -1 when a value is present. For example, a present number
+                        IsNumericValue = CInt(IsNumeric(SourceValue))
+                        ' HasValue is -1 when a value is present. For example, a present number
                         ' gives -1 And -1 = -1, while a missing number gives -1 And 0 = 0. So
-                        ' "(RightMargin And TopMargin) = 0" means the value is not a usable
+                        ' "(IsNumericValue And HasValue) = 0" means the value is not a usable
                         ' number.
-                        If Not RightMargin Then
-                            If DefaultValue = "" Then
-                                TopMargin = 0
+                        If Not IsNumericValue Then
+                            If SourceValue = "" Then
+                                HasValue = 0
                             Else
-                                TopMargin = -1
+                                HasValue = -1
                             End If
                         Else
-                            If DefaultValue = -1.7E+308 Then
-                                TopMargin = 0
+                            If SourceValue = -1.7E+308 Then
+                                HasValue = 0
                             Else
-                                TopMargin = -1
+                                HasValue = -1
                             End If
                         End If
                         ' This is the fallback for a present value. A case-2 condition replaces it
                         ' and keeps scanning, so it only applies when no later condition matches.
-                        PendingRequest = DeferredList(BottomMargin)
+                        FallbackValue = DeferredList(SourceColumnNo)
                         For LoopIndex = 1 To ConditionCount
-                            LeftMargin = 0
-                            OffsetY = 0
+                            LowerMatched = 0
+                            UpperMatched = 0
                             ' A single-criterion condition tests equality, missing, or one bound.
                             ' Other conditions test a range with both ends inclusive.
                             If Conditions(LoopIndex).SelCri = 1 Then
@@ -173,97 +173,97 @@ Namespace Charting
                                     Case 0
                                         ' Continue For skips this condition and leaves the match
                                         ' flags at 0.
-                                        If (RightMargin And TopMargin) = 0 Then Continue For
-                                        If Conditions(LoopIndex).ValArray(1) = MathHelper.ReadDouble(DefaultValue) Then LeftMargin = 1 : OffsetY = 1
+                                        If (IsNumericValue And HasValue) = 0 Then Continue For
+                                        If Conditions(LoopIndex).ValArray(1) = MathHelper.ReadDouble(SourceValue) Then LowerMatched = 1 : UpperMatched = 1
                                     Case 1
-                                        If TopMargin = 0 Then Continue For
-                                        If Conditions(LoopIndex).ValArray(1) = DefaultValue Then LeftMargin = 1 : OffsetY = 1
+                                        If HasValue = 0 Then Continue For
+                                        If Conditions(LoopIndex).ValArray(1) = SourceValue Then LowerMatched = 1 : UpperMatched = 1
                                     Case 2
                                         Select Case Conditions(LoopIndex).VarType
                                             Case 0
-                                                PendingRequest = Conditions(LoopIndex).NewValue
+                                                FallbackValue = Conditions(LoopIndex).NewValue
                                             Case 1
-                                                PendingRequest = Conditions(LoopIndex).NewValue
+                                                FallbackValue = Conditions(LoopIndex).NewValue
                                             Case 2
-                                                PendingRequest = DeferredList(CInt(Conditions(LoopIndex).NewValue))
+                                                FallbackValue = DeferredList(CInt(Conditions(LoopIndex).NewValue))
                                             Case Else
-                                                PendingRequest = -1.7E+308
+                                                FallbackValue = -1.7E+308
                                         End Select
                                     Case 3 'missing value
-                                        If RightMargin <> 0 Then
-                                            If Not DefaultValue = -1.7E+308 Then Continue For
-                                            LeftMargin = 1 : OffsetY = 1
+                                        If IsNumericValue <> 0 Then
+                                            If Not SourceValue = -1.7E+308 Then Continue For
+                                            LowerMatched = 1 : UpperMatched = 1
                                         Else
-                                            If DefaultValue = "" Then LeftMargin = 1 : OffsetY = 1
+                                            If SourceValue = "" Then LowerMatched = 1 : UpperMatched = 1
                                         End If
                                     Case 4 '<=
-                                        If (RightMargin And TopMargin) = 0 Then Continue For
-                                        If DefaultValue <= Conditions(LoopIndex).ValArray(1) Then LeftMargin = 1 : OffsetY = 1
+                                        If (IsNumericValue And HasValue) = 0 Then Continue For
+                                        If SourceValue <= Conditions(LoopIndex).ValArray(1) Then LowerMatched = 1 : UpperMatched = 1
                                     Case 5 '>=
-                                        If (RightMargin And TopMargin) = 0 Then Continue For
-                                        If MathHelper.ReadDouble(DefaultValue) >= Conditions(LoopIndex).ValArray(1) Then LeftMargin = 1 : OffsetY = 1
+                                        If (IsNumericValue And HasValue) = 0 Then Continue For
+                                        If MathHelper.ReadDouble(SourceValue) >= Conditions(LoopIndex).ValArray(1) Then LowerMatched = 1 : UpperMatched = 1
                                     Case 6 '<=
-                                        If TopMargin = 0 Then Continue For
-                                        If MathHelper.ReadDouble(DefaultValue) <= Conditions(LoopIndex).ValArray(1) Then LeftMargin = 1 : OffsetY = 1
+                                        If HasValue = 0 Then Continue For
+                                        If MathHelper.ReadDouble(SourceValue) <= Conditions(LoopIndex).ValArray(1) Then LowerMatched = 1 : UpperMatched = 1
                                     Case 7 '>=
-                                        If TopMargin = 0 Then Continue For
-                                        If DefaultValue >= Conditions(LoopIndex).ValArray(1) Then LeftMargin = 1 : OffsetY = 1
+                                        If HasValue = 0 Then Continue For
+                                        If SourceValue >= Conditions(LoopIndex).ValArray(1) Then LowerMatched = 1 : UpperMatched = 1
                                 End Select
                             Else
                                 Select Case Conditions(LoopIndex).CriArray(1)
                                     Case 0
-                                        If (RightMargin And TopMargin) <> 0 Then
-                                            If Conditions(LoopIndex).ValArray(1) <= MathHelper.ReadDouble(DefaultValue) Then LeftMargin = 1
+                                        If (IsNumericValue And HasValue) <> 0 Then
+                                            If Conditions(LoopIndex).ValArray(1) <= MathHelper.ReadDouble(SourceValue) Then LowerMatched = 1
                                         End If
                                     Case 1
-                                        If TopMargin <> 0 Then
-                                            If Conditions(LoopIndex).ValArray(1) <= DefaultValue Then LeftMargin = 1
+                                        If HasValue <> 0 Then
+                                            If Conditions(LoopIndex).ValArray(1) <= SourceValue Then LowerMatched = 1
                                         End If
                                     Case 3
-                                        If DefaultValue = "" Then LeftMargin = 1
+                                        If SourceValue = "" Then LowerMatched = 1
                                 End Select
 
                                 Select Case Conditions(LoopIndex).CriArray(2)
                                     Case 0
-                                        If (RightMargin And TopMargin) <> 0 Then
-                                            If Conditions(LoopIndex).ValArray(2) >= MathHelper.ReadDouble(DefaultValue) Then OffsetY = 1
+                                        If (IsNumericValue And HasValue) <> 0 Then
+                                            If Conditions(LoopIndex).ValArray(2) >= MathHelper.ReadDouble(SourceValue) Then UpperMatched = 1
                                         End If
                                     Case 1
-                                        If TopMargin <> 0 Then
-                                            If Conditions(LoopIndex).ValArray(2) >= DefaultValue Then OffsetY = 1
+                                        If HasValue <> 0 Then
+                                            If Conditions(LoopIndex).ValArray(2) >= SourceValue Then UpperMatched = 1
                                         End If
                                     Case 3
-                                        If DefaultValue = "" Then OffsetY = 1
+                                        If SourceValue = "" Then UpperMatched = 1
                                 End Select
                             End If
                             ' The first condition that matches wins. Later conditions are not
                             ' tested.
-                            If OffsetY = 1 And LeftMargin = 1 Then
+                            If UpperMatched = 1 And LowerMatched = 1 Then
                                 Select Case Conditions(LoopIndex).VarType
                                     Case 0
-                                        ActiveContext = Conditions(LoopIndex).NewValue
+                                        ResultValue = Conditions(LoopIndex).NewValue
                                     Case 1
-                                        ActiveContext = Conditions(LoopIndex).NewValue
+                                        ResultValue = Conditions(LoopIndex).NewValue
                                     Case 2
-                                        ActiveContext = DeferredList(CInt(Conditions(LoopIndex).NewValue))
+                                        ResultValue = DeferredList(CInt(Conditions(LoopIndex).NewValue))
                                     Case Else
-                                        ActiveContext = -1.7E+308
+                                        ResultValue = -1.7E+308
                                 End Select
                                 Exit For
                             End If
                         Next LoopIndex
                         ' After a full scan without a match, a missing value stays as the original
                         ' marker, and a present value takes the fallback.
-                        If OffsetY = 0 Or LeftMargin = 0 Then
-                            If TopMargin <> 0 Then
-                                ActiveContext = PendingRequest
+                        If UpperMatched = 0 Or LowerMatched = 0 Then
+                            If HasValue <> 0 Then
+                                ResultValue = FallbackValue
                             Else
-                                ActiveContext = DefaultValue
+                                ResultValue = SourceValue
                             End If
                         End If
                         ' The result goes into the target column, which is the first entry of
                         ' SecondaryValues.
-                        TaggedObjects(PageHeight) = ActiveContext
+                        TaggedObjects(TargetColumnNo) = ResultValue
                         Call ExportHelpers.WriteRowValues(TableIndex, 1, SecondaryValues, TaggedObjects)
                         ' Progress is reported every 1000 rows so that updates do not slow the
                         ' loop.

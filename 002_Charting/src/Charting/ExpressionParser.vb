@@ -16,13 +16,13 @@ Namespace Charting
         Private SourcePath As String
         Private TargetPath As String
         Private OffsetX As Integer
-        Private OffsetY As Integer
-        Private LeftMargin As Integer
-        Private TopMargin As Integer
-        Private RightMargin As Integer
-        Private BottomMargin As Integer
-        Private PageWidth As Integer
-        Private PageHeight As Integer
+        Private UpperMatched As Integer
+        Private LowerMatched As Integer
+        Private HasValue As Integer
+        Private IsNumericValue As Integer
+        Private SourceColumnNo As Integer
+        Private ExtraIndex As Integer
+        Private TargetColumnNo As Integer
         Private ConditionText As String
         Private ConditionEnd As Integer
         Private ConditionIndex As Integer
@@ -184,13 +184,13 @@ Namespace Charting
         Private CachedEntry As Object
         Private ActiveHandle As Object
         Private LastResult As Object
-        Private PendingRequest As Object
-        Private ActiveContext As Object
+        Private FallbackValue As Object
+        Private ResultValue As Object
         Private ValueStack() As Object
         Private SourceValues() As Object
         Private CallbackList() As Object
         Private DeferredList() As Object
-        Private DefaultValue As Object
+        Private SourceValue As Object
         ''' <summary>
         ''' This is a separate array from ListVars. Assigning one array variable to another
         ''' shares the same instance rather than copying its elements.
