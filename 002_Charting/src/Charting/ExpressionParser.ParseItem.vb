@@ -22,52 +22,52 @@ Namespace Charting
                 Exit Sub
             End If
 
-            OffsetX = InStr(ConditionText, StringTable2.GetText(180058))
+            ConditionSepPos = InStr(ConditionText, StringTable2.GetText(180058))
             ' A separator that is missing (0) or in the first position (1) leaves nothing on the
             ' left-hand side.
-            If OffsetX <= 1 Then
+            If ConditionSepPos <= 1 Then
                 _errorMessage = ReportSettings.Messages(517) & ConditionText
                 Exit Sub
             End If
-            ' Everything after the character at OffsetX becomes the right-hand side.
-            TargetPath = Trim(Right(ConditionText, Len(ConditionText) - OffsetX))
+            ' Everything after the character at ConditionSepPos becomes the right-hand side.
+            RightSide = Trim(Right(ConditionText, Len(ConditionText) - ConditionSepPos))
 
             'Act depending on what type of data or command is on the right-hand side.
-            If TargetPath = StringTable2.GetText(172067) Then
+            If RightSide = StringTable2.GetText(172067) Then
 
                 Conditions(ConditionIndex).VarType = 3
 
             Else
-                If Left(TargetPath, 1) <> StringTable2.GetText(498776) Then 'Else, check if it is the name of a column
+                If Left(RightSide, 1) <> StringTable2.GetText(498776) Then 'Else, check if it is the name of a column
                     ' The uppercased text must equal a stored name to match. On a match it is
                     ' rewritten to the column-marker form, so the column branch below handles both
                     ' spellings.
-                    SourcePath = UCase(TargetPath)
-                    If SourcePath = StringTable2.GetText(185264) Then
-                        TargetPath = StringTable2.GetText(172067)
+                    RightSideUpper = UCase(RightSide)
+                    If RightSideUpper = StringTable2.GetText(185264) Then
+                        RightSide = StringTable2.GetText(172067)
                     Else
                         For _searchIndex = 1 To ColumnLimit
-                            If ReportSettings.VarNames(_searchIndex) = SourcePath Then
-                                TargetPath = StringTable2.GetText(498776) & Format(_searchIndex)
+                            If ReportSettings.VarNames(_searchIndex) = RightSideUpper Then
+                                RightSide = StringTable2.GetText(498776) & Format(_searchIndex)
                                 Exit For
                             End If
                         Next _searchIndex
                     End If
                 End If
 
-                If TargetPath = StringTable2.GetText(172067) Then
+                If RightSide = StringTable2.GetText(172067) Then
                     Conditions(ConditionIndex).VarType = 3
-                ElseIf Left(TargetPath, 1) = StringTable2.GetText(498776) Then
+                ElseIf Left(RightSide, 1) = StringTable2.GetText(498776) Then
                     'This is a column, so get the column number.
-                    StartIndex = Len(TargetPath)
-                    If StartIndex < 2 Then
+                    RightSideLength = Len(RightSide)
+                    If RightSideLength < 2 Then
                         _errorMessage = ReportSettings.Messages(518)
                         Exit Sub
                     End If
-                    FirstColumn = MathHelper.ParseIntegerPart(Right(TargetPath, StartIndex - 1))
+                    FirstColumn = MathHelper.ParseIntegerPart(Right(RightSide, RightSideLength - 1))
                     ' Column numbers are valid only from 1 to ColumnLimit.
                     If FirstColumn < 1 Or FirstColumn > ColumnLimit Then
-                        _errorMessage = ReportSettings.Messages(519) & StringTable2.GetText(50052) & TargetPath
+                        _errorMessage = ReportSettings.Messages(519) & StringTable2.GetText(50052) & RightSide
                         Exit Sub
                     End If
                     Conditions(ConditionIndex).NewValue = FirstColumn
@@ -78,14 +78,14 @@ Namespace Charting
                     ReDim Preserve ExtraValues(RowCount)
                     ExtraValues(RowCount).VarNo = CInt(FirstColumn)
                     ExtraValues(RowCount).InternalType = BRAVATRO.Enums._InternalType.Text
-                ElseIf Left(TargetPath, 1) = StringTable2.GetText(175864) Then
+                ElseIf Left(RightSide, 1) = StringTable2.GetText(175864) Then
                     ' Takes the marker plus three digits. The digits are the KeyNames index, so a
                     ' three-digit value of 007 reads KeyNames(7).
-                    If Len(TargetPath) <> 4 Then
-                        _errorMessage = ReportSettings.Messages(520) & StringTable2.GetText(50052) & TargetPath
+                    If Len(RightSide) <> 4 Then
+                        _errorMessage = ReportSettings.Messages(520) & StringTable2.GetText(50052) & RightSide
                         Exit Sub
                     End If
-                    Conditions(ConditionIndex).NewValue = KeyNames(CInt(MathHelper.ParseIntegerPart(Mid(TargetPath, 2, 3))))
+                    Conditions(ConditionIndex).NewValue = KeyNames(CInt(MathHelper.ParseIntegerPart(Mid(RightSide, 2, 3))))
                     ' An empty key name gets the same VarType (3) as the first comparison above.
                     If Conditions(ConditionIndex).NewValue = "" Then
                         Conditions(ConditionIndex).VarType = 3
@@ -94,54 +94,54 @@ Namespace Charting
                         Conditions(ConditionIndex).VarType = 1
                     End If
                     'This is numeric
-                ElseIf InStr(StringTable2.GetText(523403) & ReportSettings.Separator & StringTable2.GetText(523408), Left(Trim(TargetPath), 1)) > 0 Then
-                    Conditions(ConditionIndex).NewValue = MathHelper.ReadDouble(TargetPath)
+                ElseIf InStr(StringTable2.GetText(523403) & ReportSettings.Separator & StringTable2.GetText(523408), Left(Trim(RightSide), 1)) > 0 Then
+                    Conditions(ConditionIndex).NewValue = MathHelper.ReadDouble(RightSide)
                     Conditions(ConditionIndex).VarType = 0
                     'We assume the rest is in error.
-                ElseIf Len(TargetPath) <= 1 Then 'Error
-                    _errorMessage = ReportSettings.Messages(520) & StringTable2.GetText(50052) & TargetPath
+                ElseIf Len(RightSide) <= 1 Then 'Error
+                    _errorMessage = ReportSettings.Messages(520) & StringTable2.GetText(50052) & RightSide
                     Exit Sub
 
                 End If
             End If
 
             'Now we will see if there are possible operations
-            LabelText = Trim(Left(ConditionText, OffsetX - 1))
+            LeftSide = Trim(Left(ConditionText, ConditionSepPos - 1))
 
-            If UCase(LabelText) = StringTable2.GetText(523429) Then
+            If UCase(LeftSide) = StringTable2.GetText(523429) Then
                 Conditions(ConditionIndex).SelCri = 1
                 Conditions(ConditionIndex).CriArray(1) = 2
-            ElseIf UCase(LabelText) = StringTable2.GetText(185264) Then
+            ElseIf UCase(LeftSide) = StringTable2.GetText(185264) Then
                 Conditions(ConditionIndex).SelCri = 1
                 Conditions(ConditionIndex).CriArray(1) = 3
             Else
                 ' Only the first occurrence is used, so in "a-b-c" the left term is "a" and the
                 ' right term is "b-c".
-                MaxItems = InStr(LabelText, StringTable2.GetText(318739))
-                If MaxItems = 1 And Len(LabelText) = 1 Then
+                RangeMarkPos = InStr(LeftSide, StringTable2.GetText(318739))
+                If RangeMarkPos = 1 And Len(LeftSide) = 1 Then
                     _errorMessage = ReportSettings.Messages(520)
                     Exit Sub
-                ElseIf MaxItems > 0 And MaxItems <> 1 And MaxItems <> Len(LabelText) Then 'we have formula!
+                ElseIf RangeMarkPos > 0 And RangeMarkPos <> 1 And RangeMarkPos <> Len(LeftSide) Then 'we have formula!
                     Conditions(ConditionIndex).SelCri = 2
-                    TitleText = Trim(Left(LabelText, MaxItems - 1))
-                    RetryLimit = 1
+                    TermText = Trim(Left(LeftSide, RangeMarkPos - 1))
+                    TermSlot = 1
                     ParseSegment()
                     If Len(_errorMessage) > 0 Then Exit Sub
-                    TitleText = Trim(Right(LabelText, Len(LabelText) - MaxItems))
-                    RetryLimit = 2
+                    TermText = Trim(Right(LeftSide, Len(LeftSide) - RangeMarkPos))
+                    TermSlot = 2
                     ParseSegment()
                     If Len(_errorMessage) > 0 Then Exit Sub
                 Else
                     Conditions(ConditionIndex).SelCri = 1
                     ' With no operator, the whole text is the single term.
-                    If MaxItems = 0 Then
-                        TitleText = Trim(LabelText)
-                        RetryLimit = 1
+                    If RangeMarkPos = 0 Then
+                        TermText = Trim(LeftSide)
+                        TermSlot = 1
                         ParseSegment()
                         If Len(_errorMessage) > 0 Then Exit Sub
-                    ElseIf MaxItems = 1 Then
-                        TitleText = Right(LabelText, Len(LabelText) - 1)
-                        RetryLimit = 1
+                    ElseIf RangeMarkPos = 1 Then
+                        TermText = Right(LeftSide, Len(LeftSide) - 1)
+                        TermSlot = 1
                         ParseSegment()
                         If Len(_errorMessage) > 0 Then Exit Sub
                         ' A leading operator gives 4 for a numeric term (CriArray 0) and 6
@@ -154,8 +154,8 @@ Namespace Charting
                     Else
                         ' This branch is reached only when the operator is the last character. It
                         ' gives 5 for a numeric term and 7 otherwise.
-                        TitleText = Left(LabelText, Len(LabelText) - 1)
-                        RetryLimit = 1
+                        TermText = Left(LeftSide, Len(LeftSide) - 1)
+                        TermSlot = 1
                         ParseSegment()
                         If Len(_errorMessage) > 0 Then Exit Sub
                         If Conditions(ConditionIndex).CriArray(1) = 0 Then
@@ -170,29 +170,29 @@ Namespace Charting
         End Sub
 
         ''' <summary>
-        ''' Parses TitleText into term slot RetryLimit (1 or 2). Callers must set both fields before
+        ''' Parses TermText into term slot TermSlot (1 or 2). Callers must set both fields before
         ''' the call.
         ''' </summary>
         Private Sub ParseSegment()
-            If Left(TitleText, 1) = StringTable2.GetText(175864) Then
-                If Len(TitleText) <> 4 Then
+            If Left(TermText, 1) = StringTable2.GetText(175864) Then
+                If Len(TermText) <> 4 Then
                     _errorMessage = ReportSettings.Messages(522)
                     Exit Sub
                 End If
-                Conditions(ConditionIndex).ValArray(RetryLimit) = KeyNames(CInt(MathHelper.ParseIntegerPart(Mid(TitleText, 2, 3))))
-                Conditions(ConditionIndex).CriArray(RetryLimit) = 1
-            ElseIf InStr(StringTable2.GetText(523403) & ReportSettings.Separator & StringTable2.GetText(523408), Left(Trim(TitleText), 1)) > 0 Then
-                Conditions(ConditionIndex).CriArray(RetryLimit) = 0
-                Conditions(ConditionIndex).ValArray(RetryLimit) = MathHelper.ReadDouble(TitleText)
+                Conditions(ConditionIndex).ValArray(TermSlot) = KeyNames(CInt(MathHelper.ParseIntegerPart(Mid(TermText, 2, 3))))
+                Conditions(ConditionIndex).CriArray(TermSlot) = 1
+            ElseIf InStr(StringTable2.GetText(523403) & ReportSettings.Separator & StringTable2.GetText(523408), Left(Trim(TermText), 1)) > 0 Then
+                Conditions(ConditionIndex).CriArray(TermSlot) = 0
+                Conditions(ConditionIndex).ValArray(TermSlot) = MathHelper.ReadDouble(TermText)
             Else
                 ' Empty text is accepted as an empty non-numeric term. Any other unrecognised text
                 ' is an error.
-                If Len(TitleText) > 0 Then
-                    _errorMessage = ReportSettings.Messages(520) & StringTable2.GetText(50052) & TitleText
+                If Len(TermText) > 0 Then
+                    _errorMessage = ReportSettings.Messages(520) & StringTable2.GetText(50052) & TermText
                     Exit Sub
                 End If
-                Conditions(ConditionIndex).CriArray(RetryLimit) = 1
-                Conditions(ConditionIndex).ValArray(RetryLimit) = ""
+                Conditions(ConditionIndex).CriArray(TermSlot) = 1
+                Conditions(ConditionIndex).ValArray(TermSlot) = ""
             End If
         End Sub
 

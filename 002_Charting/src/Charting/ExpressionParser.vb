@@ -8,14 +8,14 @@ Namespace Charting
         ''' strings and objects.
         ''' </summary>
         Private QuietMode As Boolean
-        Private RetryLimit As Integer
-        Private TitleText As String
-        Private MaxItems As Integer
-        Private LabelText As String
-        Private StartIndex As Integer
-        Private SourcePath As String
-        Private TargetPath As String
-        Private OffsetX As Integer
+        Private TermSlot As Integer
+        Private TermText As String
+        Private RangeMarkPos As Integer
+        Private LeftSide As String
+        Private RightSideLength As Integer
+        Private RightSideUpper As String
+        Private RightSide As String
+        Private ConditionSepPos As Integer
         Private UpperMatched As Integer
         Private LowerMatched As Integer
         Private HasValue As Integer
