@@ -8,8 +8,8 @@ Partial Friend NotInheritable Class ExpressionParser
         FormatHelpers.NormalizeLine(Formula, StringTable2.GetText(50052))
 
         'CHECK PROTOTYPE: Means for VAR vvvvv* PER(nnnn) INTO varlist$
-        If GroupIndex = 1 Then
-            ' GroupIndex 1 expects a 7-character prefix and any other value an 8-character one;
+        If FormVariant = 1 Then
+            ' FormVariant 1 expects a 7-character prefix and any other value an 8-character one;
             ' the offsets below depend on these lengths.
             If Left(Formula, 7) <> StringTable2.GetText(521236) Then
                 _errorMessage = ReportSettings.Messages(535) : Exit Sub
@@ -19,13 +19,13 @@ Partial Friend NotInheritable Class ExpressionParser
                 _errorMessage = ReportSettings.Messages(536) : Exit Sub
             End If
         End If
-        Generation = Len(Formula)
-        If GroupIndex = 1 Then
+        FullLength = Len(Formula)
+        If FormVariant = 1 Then
             ' Takes the text after the prefix and leaves off the final character, e.g. length 20
             ' gives characters 8 to 19.
-            ListText = Mid(Formula, 8, Generation - 8)
+            ListText = Mid(Formula, 8, FullLength - 8)
         Else
-            ListText = Mid(Formula, 9, Generation - 9)
+            ListText = Mid(Formula, 9, FullLength - 9)
         End If
         ' At least three characters are needed: a mode digit, one separator and a name.
         If Len(ListText) < 3 Then
@@ -34,8 +34,8 @@ Partial Friend NotInheritable Class ExpressionParser
 
         ' The first character selects what is written: 0 the value, 1 the position in its block, 2
         ' the block number.
-        Coefficient = Int(MathHelper.ParseIntegerPart(Left(ListText, 1)))
-        If Coefficient > 2 Or Coefficient < 0 Then
+        OutputMode = Int(MathHelper.ParseIntegerPart(Left(ListText, 1)))
+        If OutputMode > 2 Or OutputMode < 0 Then
             _errorMessage = ReportSettings.Messages(538) : Exit Sub
         End If
         ' Drops the mode digit and the character after it.
@@ -45,13 +45,13 @@ Partial Friend NotInheritable Class ExpressionParser
 
         'SET VARLIST IN LIST ORDER
         ReDim TertiaryValues(ColumnLimit)
-        SliceCount = 0
-        FormulaHelpers.MergeVarNumbers(SliceCount, TargetCount, SecondaryValues, TertiaryValues)
-        FormulaHelpers.MergeVarNumbers(SliceCount, ListVarCount, ListVars, TertiaryValues)
+        MergedVarCount = 0
+        FormulaHelpers.MergeVarNumbers(MergedVarCount, TargetCount, SecondaryValues, TertiaryValues)
+        FormulaHelpers.MergeVarNumbers(MergedVarCount, ListVarCount, ListVars, TertiaryValues)
 
         ReDim LastFilledRows(ColumnLimit)
         ' Starting at 2 leaves the first merged entry out of the row count.
-        For _searchIndex = 2 To SliceCount
+        For _searchIndex = 2 To MergedVarCount
             VarNumber = TertiaryValues(_searchIndex).VarNo
             LastFilledRows(VarNumber) = ExportHelpers.FindLastFilledRow(VarNumber, RowLimit)
             If _searchIndex = 2 Then
@@ -63,13 +63,13 @@ Partial Friend NotInheritable Class ExpressionParser
         If FilledRowCount < 1 Then _errorMessage = ReportSettings.Messages(464) : Exit Sub
         ' The output length is rows times source columns, e.g. 500 × 3 = 1500, computed in Single
         ' so it is checked before the CInt below.
-        Bias = CSng(FilledRowCount) * CSng(ListVarCount)
-        If Bias > 32000 Then _errorMessage = ReportSettings.Messages(465) : Exit Sub
+        OutputLength = CSng(FilledRowCount) * CSng(ListVarCount)
+        If OutputLength > 32000 Then _errorMessage = ReportSettings.Messages(465) : Exit Sub
 
         'READ Data INTO 2-DIMENSIONAL ARRAY xxx(iobs,ivar)
-        ReDim ObjectItems(CInt(Bias))
+        ReDim ObjectItems(CInt(OutputLength))
         ItemCount = 0
-        For _searchIndex = 1 To SliceCount : TertiaryValues(_searchIndex).InternalType = BRAVATRO.Enums._InternalType.Text : Next _searchIndex
+        For _searchIndex = 1 To MergedVarCount : TertiaryValues(_searchIndex).InternalType = BRAVATRO.Enums._InternalType.Text : Next _searchIndex
 
         ' In this state only the source column numbers are recorded and no data is read.
         If QuietMode Then
@@ -81,9 +81,9 @@ Partial Friend NotInheritable Class ExpressionParser
         End If
 
         For TableIndex = 1 To FilledRowCount
-            ExportHelpers.ApplyRowValues(TableIndex, SliceCount, TertiaryValues, TaggedObjects, TableCount)
+            ExportHelpers.ApplyRowValues(TableIndex, MergedVarCount, TertiaryValues, TaggedObjects, TableCount)
             For LineCount = 1 To ListVarCount
-                If GroupIndex = 1 Then
+                If FormVariant = 1 Then
                     ' Column-major order: each source column fills a block of FilledRowCount rows,
                     ' e.g. 4 rows, column 2, row 3 goes to 7.
                     ObjectItems(TableIndex + (LineCount - 1) * FilledRowCount) = TaggedObjects(ListVars(LineCount).VarNo)
@@ -96,16 +96,16 @@ Partial Friend NotInheritable Class ExpressionParser
 
         'Compute MEANS FOR VAR varlist PER nnnn
         ScanIndex = 0 : ScanCount = 1
-        For TableIndex = 1 To CInt(Bias)
+        For TableIndex = 1 To CInt(OutputLength)
             ScanIndex = ScanIndex + 1
-            If GroupIndex = 1 Then
+            If FormVariant = 1 Then
                 ' ScanIndex cycles within a block and ScanCount counts blocks, e.g. block length 3
                 ' gives 1,2,3,1,2,3 and 1,1,1,2,2,2.
                 If ScanIndex > FilledRowCount Then ScanIndex = 1 : ScanCount = 1 + ScanCount
             Else
                 If ScanIndex > ListVarCount Then ScanIndex = 1 : ScanCount = 1 + ScanCount
             End If
-            Select Case Coefficient
+            Select Case OutputMode
                 Case 0
                     TaggedObjects(SecondaryValues(1).VarNo) = ObjectItems(TableIndex)
                 Case 2
@@ -125,7 +125,7 @@ Partial Friend NotInheritable Class ExpressionParser
         FormatHelpers.NormalizeLine(Formula, StringTable2.GetText(50052))
 
         'CHECK PROTOTYPE: Means for VAR* vvvvv* PER(nnnn) INTO (New*)var
-        If GroupIndex = 1 Then
+        If FormVariant = 1 Then
             If Left(Formula, 9) <> StringTable2.GetText(520623) Then
                 _errorMessage = ReportSettings.Messages(539) : Exit Sub
             End If
@@ -134,11 +134,11 @@ Partial Friend NotInheritable Class ExpressionParser
                 _errorMessage = ReportSettings.Messages(540) : Exit Sub
             End If
         End If
-        Generation = Len(Formula)
-        If GroupIndex = 1 Then
-            ListText = Mid(Formula, 10, Generation - 10)
+        FullLength = Len(Formula)
+        If FormVariant = 1 Then
+            ListText = Mid(Formula, 10, FullLength - 10)
         Else
-            ListText = Mid(Formula, 11, Generation - 11)
+            ListText = Mid(Formula, 11, FullLength - 11)
         End If
 
         ' The separator must follow at least one character and must not be the last character.
@@ -186,7 +186,7 @@ Partial Friend NotInheritable Class ExpressionParser
         'PUT VARS INTO COLUMN ORDER
         ListVars(1).InternalType = BRAVATRO.Enums._InternalType.Text
         ReDim TertiaryValues(ColumnLimit)
-        SliceCount = 0
+        MergedVarCount = 0
         ReDim ObjectItems(FilledRowCount)
         LineCount = ListVars(1).VarNo
         ScanCount = 0 : ScanIndex = 0
@@ -205,7 +205,7 @@ Partial Friend NotInheritable Class ExpressionParser
         Next TableIndex
 
         ' Both fills read ObjectItems, FilledRowCount, ChunkCount and ScanCount as set above.
-        If GroupIndex = 1 Then FillBlockGrid() Else FillMissingRows()
+        If FormVariant = 1 Then FillBlockGrid() Else FillMissingRows()
     End Sub
     Private Sub FillMissingRows()
 

@@ -23,18 +23,18 @@ Partial Friend NotInheritable Class ExpressionParser
 
     ''' <summary>
     ''' The forms that rebuild the whole column from every row: the prefix of the formula picks
-    ''' the series or the block form and its variant (GroupIndex). The longer prefixes are tried
+    ''' the series or the block form and its variant (FormVariant). The longer prefixes are tried
     ''' first; any other text goes to the first series form, which reports it.
     ''' </summary>
     Private Sub ProcessAllRows()
         If InStr(Formula, StringTable2.GetText(520949)) = 1 Then
-            GroupIndex = 2 : ParseExtendedHeader()
+            FormVariant = 2 : ParseExtendedHeader()
         ElseIf InStr(Formula, StringTable2.GetText(520623)) = 1 Then
-            GroupIndex = 1 : ParseExtendedHeader()
+            FormVariant = 1 : ParseExtendedHeader()
         ElseIf InStr(Formula, StringTable2.GetText(521507)) = 1 Then
-            GroupIndex = 2 : ParseSeriesHeader()
+            FormVariant = 2 : ParseSeriesHeader()
         Else
-            GroupIndex = 1 : ParseSeriesHeader()
+            FormVariant = 1 : ParseSeriesHeader()
         End If
     End Sub
 

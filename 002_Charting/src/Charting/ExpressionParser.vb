@@ -74,12 +74,12 @@ Namespace Charting
         Private ScanCount As Integer
         Private ScanIndex As Integer
         Private LineCount As Integer
-        Private Bias As Double
-        Private SliceCount As Integer
+        Private OutputLength As Double
+        Private MergedVarCount As Integer
         Private ListVarCount As Integer
-        Private Coefficient As Double
+        Private OutputMode As Double
         Private ListText As String
-        Private Generation As Integer
+        Private FullLength As Integer
         Private ProfileName As String
         Private RetryCount As Integer
         Private TokenPrecedence As Integer
@@ -147,7 +147,7 @@ Namespace Charting
         Private OwnerName As String
         Private _searchIndex As Integer
         Private GroupCount As Integer
-        Private GroupIndex As Integer
+        Private FormVariant As Integer
         Private FormulaAsTyped As String
         Private ThrottleLimit As Integer
         Private StartRow As Integer
