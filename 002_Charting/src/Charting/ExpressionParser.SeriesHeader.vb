@@ -95,23 +95,23 @@ Partial Friend NotInheritable Class ExpressionParser
         Next TableIndex
 
         'Compute MEANS FOR VAR varlist PER nnnn
-        ScanIndex = 0 : ScanCount = 1
+        PositionInBlock = 0 : BlockCount = 1
         For TableIndex = 1 To CInt(OutputLength)
-            ScanIndex = ScanIndex + 1
+            PositionInBlock = PositionInBlock + 1
             If FormVariant = 1 Then
-                ' ScanIndex cycles within a block and ScanCount counts blocks, e.g. block length 3
+                ' PositionInBlock cycles within a block and BlockCount counts blocks, e.g. block length 3
                 ' gives 1,2,3,1,2,3 and 1,1,1,2,2,2.
-                If ScanIndex > FilledRowCount Then ScanIndex = 1 : ScanCount = 1 + ScanCount
+                If PositionInBlock > FilledRowCount Then PositionInBlock = 1 : BlockCount = 1 + BlockCount
             Else
-                If ScanIndex > ListVarCount Then ScanIndex = 1 : ScanCount = 1 + ScanCount
+                If PositionInBlock > ListVarCount Then PositionInBlock = 1 : BlockCount = 1 + BlockCount
             End If
             Select Case OutputMode
                 Case 0
                     TaggedObjects(SecondaryValues(1).VarNo) = ObjectItems(TableIndex)
                 Case 2
-                    TaggedObjects(SecondaryValues(1).VarNo) = ScanCount
+                    TaggedObjects(SecondaryValues(1).VarNo) = BlockCount
                 Case 1
-                    TaggedObjects(SecondaryValues(1).VarNo) = ScanIndex
+                    TaggedObjects(SecondaryValues(1).VarNo) = PositionInBlock
             End Select
             ExportHelpers.WriteRowValues(TableIndex, 1, SecondaryValues, TaggedObjects)
             If TableIndex Mod 1000 = 0 Then ExportHelpers.ShowStatus(StringTable2.GetText(523289) & SecondaryValues(1).VarNo & StringTable2.GetText(523310) & TableIndex, False, True)
@@ -146,9 +146,9 @@ Partial Friend NotInheritable Class ExpressionParser
         If LineCount <= 1 Or _
            LineCount = Len(ListText) Then _errorMessage = ReportSettings.Messages(541) & StringTable2.GetText(50052) & Formula : Exit Sub
 
-        Elasticity = Int(MathHelper.ParseIntegerPart(Left(ListText, LineCount - 1)))
-        If Elasticity >= 1 And Elasticity <= 1000 Then
-            ChunkCount = CInt(Elasticity)
+        ParsedNumber = Int(MathHelper.ParseIntegerPart(Left(ListText, LineCount - 1)))
+        If ParsedNumber >= 1 And ParsedNumber <= 1000 Then
+            BlockLength = CInt(ParsedNumber)
         Else
             _errorMessage = ReportSettings.Messages(542) & StringTable2.GetText(50052) & Formula : Exit Sub
         End If
@@ -158,9 +158,9 @@ Partial Friend NotInheritable Class ExpressionParser
         If LineCount <= 1 Or _
            LineCount = Len(ListText) Then _errorMessage = ReportSettings.Messages(498) & StringTable2.GetText(50052) & Formula : Exit Sub
 
-        Elasticity = Int(MathHelper.ParseIntegerPart(Left(ListText, LineCount - 1)))
-        If Elasticity >= 1 And Elasticity <= 1000 Then
-            ChunkSize = CInt(Elasticity)
+        ParsedNumber = Int(MathHelper.ParseIntegerPart(Left(ListText, LineCount - 1)))
+        If ParsedNumber >= 1 And ParsedNumber <= 1000 Then
+            PickedPosition = CInt(ParsedNumber)
         Else
             _errorMessage = ReportSettings.Messages(499) & StringTable2.GetText(50052) & Formula : Exit Sub
         End If
@@ -189,42 +189,42 @@ Partial Friend NotInheritable Class ExpressionParser
         MergedVarCount = 0
         ReDim ObjectItems(FilledRowCount)
         LineCount = ListVars(1).VarNo
-        ScanCount = 0 : ScanIndex = 0
+        BlockCount = 0 : PositionInBlock = 0
 
-        ' ScanCount counts blocks of ChunkCount rows; with ChunkCount 3 and 7 rows it ends at 3,
+        ' BlockCount counts blocks of BlockLength rows; with BlockLength 3 and 7 rows it ends at 3,
         ' and FillMissingRows loops that many times.
         For TableIndex = 1 To FilledRowCount
-            ScanIndex = ScanIndex + 1
-            If ScanIndex = 1 Then
-                ScanCount = ScanCount + 1
-            ElseIf ScanIndex = ChunkCount Then
-                ScanIndex = 0
+            PositionInBlock = PositionInBlock + 1
+            If PositionInBlock = 1 Then
+                BlockCount = BlockCount + 1
+            ElseIf PositionInBlock = BlockLength Then
+                PositionInBlock = 0
             End If
             ExportHelpers.ApplyRowValues(TableIndex, 1, ListVars, TaggedObjects, TableCount)
             ObjectItems(TableIndex) = TaggedObjects(LineCount)
         Next TableIndex
 
-        ' Both fills read ObjectItems, FilledRowCount, ChunkCount and ScanCount as set above.
+        ' Both fills read ObjectItems, FilledRowCount, BlockLength and BlockCount as set above.
         If FormVariant = 1 Then FillBlockGrid() Else FillMissingRows()
     End Sub
     Private Sub FillMissingRows()
 
-        ' PaddingBottom is the running source row across all blocks.
-        PaddingBottom = 0
-        For TableIndex = 1 To ScanCount
-            For ItemCount = 1 To ChunkCount
-                PaddingBottom = PaddingBottom + 1
-                If PaddingBottom <= FilledRowCount Then
-                    TaggedObjects(SecondaryValues(1).VarNo) = ObjectItems(PaddingBottom)
+        ' SourceRow is the running source row across all blocks.
+        SourceRow = 0
+        For TableIndex = 1 To BlockCount
+            For ItemCount = 1 To BlockLength
+                SourceRow = SourceRow + 1
+                If SourceRow <= FilledRowCount Then
+                    TaggedObjects(SecondaryValues(1).VarNo) = ObjectItems(SourceRow)
                 Else
                     ' Positions past the last data row get -1.7E+308, padding the final block to
                     ' full length.
                     TaggedObjects(SecondaryValues(1).VarNo) = -1.7E+308
                 End If
-                ' Only the value at position ChunkSize of each block is written, as row
-                ' TableIndex, e.g. ChunkCount 3, ChunkSize 2, 7 rows give source rows 2 and 5,
-                ' then the padding value. A ChunkSize above ChunkCount writes nothing.
-                If ItemCount = ChunkSize Then
+                ' Only the value at position PickedPosition of each block is written, as row
+                ' TableIndex, e.g. BlockLength 3, PickedPosition 2, 7 rows give source rows 2 and 5,
+                ' then the padding value. A PickedPosition above BlockLength writes nothing.
+                If ItemCount = PickedPosition Then
                     ExportHelpers.WriteRowValues(TableIndex, 1, SecondaryValues, TaggedObjects)
                 End If
             Next ItemCount

@@ -24,32 +24,32 @@ Partial Friend NotInheritable Class ExpressionParser
         'Ucitamo u prenoseci:
         '1) broj readera:
 
-        ScanCount = 0
+        BlockCount = 0
 
-        ' ScanCount becomes the ceiling of FilledRowCount / ChunkCount, e.g. 10 values in 3 chunks
-        ' gives 4 rows. ChunkCount must be positive whenever FilledRowCount is above zero, or this
+        ' BlockCount becomes the ceiling of FilledRowCount / BlockLength, e.g. 10 values in 3 chunks
+        ' gives 4 rows. BlockLength must be positive whenever FilledRowCount is above zero, or this
         ' loop never ends.
-        While ScanCount * ChunkCount < FilledRowCount
-            ScanCount += 1
+        While BlockCount * BlockLength < FilledRowCount
+            BlockCount += 1
         End While
         ItemCount = 0
 
-        For TableIndex = 1 To ScanCount
+        For TableIndex = 1 To BlockCount
 
-            For ItemCount = 1 To ChunkCount
+            For ItemCount = 1 To BlockLength
 
                 ' Values are laid out column by column: with 4 rows, item 2 of row 1 is value 5.
                 ' Slots past FilledRowCount are filled with the missing marker.
-                PaddingRight = TableIndex + (ItemCount - 1) * ScanCount
+                SourcePosition = TableIndex + (ItemCount - 1) * BlockCount
 
-                If PaddingRight <= FilledRowCount Then
-                    TaggedObjects(SecondaryValues(1).VarNo) = ObjectItems(PaddingRight)
+                If SourcePosition <= FilledRowCount Then
+                    TaggedObjects(SecondaryValues(1).VarNo) = ObjectItems(SourcePosition)
                 Else
                     TaggedObjects(SecondaryValues(1).VarNo) = -1.7E+308    'missing
                 End If
 
                 'Row by row !
-                If ItemCount = ChunkSize Then
+                If ItemCount = PickedPosition Then
                     ExportHelpers.WriteRowValues(TableIndex, 1, SecondaryValues, TaggedObjects)
                 End If
 
@@ -72,23 +72,23 @@ Partial Friend NotInheritable Class ExpressionParser
             If ReportSettings.Commands(_searchIndex).CommandType = 1 _
                 Or ReportSettings.Commands(_searchIndex).CommandType = 3 Then
 
-                PaddingTop = Len(ReportSettings.Commands(_searchIndex).CommandName) + 1
+                CommandPrefixLength = Len(ReportSettings.Commands(_searchIndex).CommandName) + 1
 
                 ' Commands are checked in index order and the first name that prefixes the label
-                ' wins. PaddingTop counts the leading slash.
-                If Left(Formula, PaddingTop) = "/" & ReportSettings.Commands(_searchIndex).CommandName Then
-                    ShiftAmount = _searchIndex
+                ' wins. CommandPrefixLength counts the leading slash.
+                If Left(Formula, CommandPrefixLength) = "/" & ReportSettings.Commands(_searchIndex).CommandName Then
+                    CommandIndex = _searchIndex
                     Exit For
                 End If
             End If
         Next
 
-        If ShiftAmount = 0 Then
+        If CommandIndex = 0 Then
             _errorMessage = ReportSettings.Messages(546) & ": " & Formula
             Return
         Else ' Extract subcommands
             ' Strips "/NAME" so only the subcommands remain, e.g. "/LAG 2" leaves " 2".
-            Formula = Right(Formula, Len(Formula) - PaddingTop)
+            Formula = Right(Formula, Len(Formula) - CommandPrefixLength)
             FormatHelpers.ReplaceString(Formula, "| ")
             FormatHelpers.ReplaceString(Formula, " |")
         End If
@@ -115,7 +115,7 @@ Partial Friend NotInheritable Class ExpressionParser
                 AlignmentPadding = SecondaryValues(LoopIndex).VarNo
                 'Reset the temporary result variable(procedure independent):
                 ExtraValues(1) = TertiaryValues(LoopIndex)
-                Select Case ShiftAmount
+                Select Case CommandIndex
 
                     ' These transforms move or rank values without arithmetic, so text columns are
                     ' kept as text.
@@ -134,7 +134,7 @@ Partial Friend NotInheritable Class ExpressionParser
                 Next
 
                 'Program transform:
-                Select Case ShiftAmount
+                Select Case CommandIndex
                     ' An error stops the whole run, so later variables stay unchanged.
                     Case 44 : ShiftValuesForward() : If Len(_errorMessage) > 0 Then Return
                     Case 45 : ShiftValuesBackward() : If Len(_errorMessage) > 0 Then Return
@@ -241,16 +241,16 @@ Partial Friend NotInheritable Class ExpressionParser
         ' window of 3, row 3 is the mean of rows 1 to 3, or of rows 1 and 3 if row 2 is missing.
         For TableIndex = LagLength To RangeRowCount
             Density = 0
-            BatchSize = 0
+            WindowCount = 0
             For _searchIndex = 1 To LagLength
                 _currentValue = SourceValues(TableIndex - _searchIndex + 1)
                 If SourceValues(TableIndex - _searchIndex + 1) <> -1.7E+308 Then
-                    BatchSize += 1
+                    WindowCount += 1
                     Density += _currentValue
                 End If
             Next _searchIndex
-            If BatchSize > 0 Then
-                Density /= BatchSize
+            If WindowCount > 0 Then
+                Density /= WindowCount
             Else
                 ' A window with no valid values gives a missing result, not zero.
                 Density = -1.7E+308
@@ -263,7 +263,7 @@ Partial Friend NotInheritable Class ExpressionParser
     Private Sub CompactValidValues()
         RankUtilities.SortValues(ExtraValues(1).DataType, RangeRowCount, SourceValues)
 
-        ColorDepth = 0 'Number of valid values in reconstructed variable.
+        ValidCount = 0 'Number of valid values in reconstructed variable.
 
         'Loop an original variable to find missing value:
         For TableIndex = 1 To RangeRowCount
@@ -288,15 +288,15 @@ Partial Friend NotInheritable Class ExpressionParser
 
             'Only if a single value is not missing:
             If Not _isMissing Then
-                ColorDepth += 1
+                ValidCount += 1
                 ' Valid values are packed upward in their original order, e.g. 5, missing, 7
                 ' becomes 5, 7, missing.
-                DeferredList(ColorDepth) = SourceValues(TableIndex)
+                DeferredList(ValidCount) = SourceValues(TableIndex)
             End If
         Next TableIndex
 
         'In the rest fields there are the remainings of original data vector:
-        For TableIndex = ColorDepth + 1 To RangeRowCount
+        For TableIndex = ValidCount + 1 To RangeRowCount
             DeferredList(TableIndex) = -1.7E+308
         Next TableIndex
     End Sub

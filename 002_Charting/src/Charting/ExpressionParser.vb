@@ -58,21 +58,21 @@ Namespace Charting
         Private Elevation As Double
         Private Azimuth As Double
         Private _isMissing As Boolean
-        Private ColorDepth As Integer
-        Private BatchSize As Integer
+        Private ValidCount As Integer
+        Private WindowCount As Integer
         Private Density As Double
         Private LoopIndex As Integer
         Private SourceVarCount As Integer
-        Private ShiftAmount As Integer
-        Private PaddingTop As Integer
+        Private CommandIndex As Integer
+        Private CommandPrefixLength As Integer
         Private PaddingLeft As Integer
-        Private PaddingRight As Integer
-        Private PaddingBottom As Integer
-        Private ChunkSize As Integer
-        Private ChunkCount As Integer
-        Private Elasticity As Double
-        Private ScanCount As Integer
-        Private ScanIndex As Integer
+        Private SourcePosition As Integer
+        Private SourceRow As Integer
+        Private PickedPosition As Integer
+        Private BlockLength As Integer
+        Private ParsedNumber As Double
+        Private BlockCount As Integer
+        Private PositionInBlock As Integer
         Private LineCount As Integer
         Private OutputLength As Double
         Private MergedVarCount As Integer
