@@ -9,11 +9,11 @@ Partial Friend NotInheritable Class ExpressionParser
 
     Private Sub Prepare()
 
-        ' SourceValues and DeferredList are indexed 1 to MaxWidth, so both need at least MaxWidth + 1
+        ' SourceValues and DeferredList are indexed 1 to PointCount, so both need at least PointCount + 1
         ' entries; index 0 is unused.
-        MaxWidth = RangeRowCount
+        PointCount = RangeRowCount
 
-        If MaxWidth < 5 Then
+        If PointCount < 5 Then
 
             'Error: too few points'
             _errorMessage = ReportSettings.Messages(501)
@@ -21,31 +21,31 @@ Partial Friend NotInheritable Class ExpressionParser
 
         End If
 
-        ObjectItems = New Object(MaxWidth) {}
+        ObjectItems = New Object(PointCount) {}
 
-        ResourceVersion = 0
-        For TableIndex = 1 To MaxWidth
+        LeadingMissingCount = 0
+        For TableIndex = 1 To PointCount
 
             If SourceValues(TableIndex) <> -1.7E+308 Then
 
                 'Store nonmissing x value.'
                 _currentValue = SourceValues(TableIndex)
-                ' Setting the loop variable past MaxWidth ends the scan at the first regular
-                ' value, so ResourceVersion is the count of leading missing points.
-                TableIndex = MaxWidth + 1
+                ' Setting the loop variable past PointCount ends the scan at the first regular
+                ' value, so LeadingMissingCount is the count of leading missing points.
+                TableIndex = PointCount + 1
 
             Else
 
                 'Special.'
-                ResourceVersion = TableIndex
+                LeadingMissingCount = TableIndex
 
             End If
 
         Next TableIndex
 
-        ' At least five regular points must follow the leading gap; for example, MaxWidth = 8
+        ' At least five regular points must follow the leading gap; for example, PointCount = 8
         ' allows at most 3 leading missing points.
-        If ResourceVersion > MaxWidth - 5 Then
+        If LeadingMissingCount > PointCount - 5 Then
 
             'Error: not enough data'
             _errorMessage = ReportSettings.Messages(502)
@@ -54,9 +54,9 @@ Partial Friend NotInheritable Class ExpressionParser
         End If
 
         'If any special x values'
-        If ResourceVersion > 0 Then
+        If LeadingMissingCount > 0 Then
 
-            For TableIndex = 1 To ResourceVersion
+            For TableIndex = 1 To LeadingMissingCount
 
                 ' Leading missing points repeat the first regular value.
                 SourceValues(TableIndex) = _currentValue
@@ -65,50 +65,50 @@ Partial Friend NotInheritable Class ExpressionParser
 
         End If
 
-        MinWidth = ResourceVersion + 1
-        LastPageNumber = MaxWidth
-        Do While SourceValues(LastPageNumber) = -1.7E+308 And LastPageNumber > 0
+        FirstRegular = LeadingMissingCount + 1
+        LastRegular = PointCount
+        Do While SourceValues(LastRegular) = -1.7E+308 And LastRegular > 0
 
-            LastPageNumber -= 1
+            LastRegular -= 1
 
         Loop
 
-        If LastPageNumber = 0 Then
+        If LastRegular = 0 Then
 
             'Error: not enough data'
             _errorMessage = ReportSettings.Messages(503)
             Exit Sub
 
         End If
-        If LastPageNumber <> MaxWidth Then
+        If LastRegular <> PointCount Then
 
             ' Trailing missing points repeat the last regular value.
-            For TableIndex = MaxWidth To LastPageNumber + 1 Step -1
+            For TableIndex = PointCount To LastRegular + 1 Step -1
 
-                SourceValues(TableIndex) = SourceValues(LastPageNumber)
+                SourceValues(TableIndex) = SourceValues(LastRegular)
 
             Next TableIndex
 
         End If
 
         'special x value, find corners. Then put points in middle.'
-        For TableIndex = MinWidth To LastPageNumber
+        For TableIndex = FirstRegular To LastRegular
 
             ' Each filled point becomes the left end for the next one, so a gap moves halfway each
             ' step; for example, 10, missing, missing, 20 becomes 15 and then 17.5.
             If SourceValues(TableIndex) = -1.7E+308 Then
 
                 'special x found. '
-                FirstPageNumber = TableIndex + 1
+                NextRegular = TableIndex + 1
 
                 'find next regular value.'
-                Do While SourceValues(FirstPageNumber) = -1.7E+308 And FirstPageNumber < MaxWidth
+                Do While SourceValues(NextRegular) = -1.7E+308 And NextRegular < PointCount
 
-                    FirstPageNumber += 1
+                    NextRegular += 1
 
                 Loop
 
-                If FirstPageNumber = MaxWidth Then
+                If NextRegular = PointCount Then
 
                     _errorMessage = ReportSettings.Messages(503)
                     Exit Sub
@@ -116,13 +116,13 @@ Partial Friend NotInheritable Class ExpressionParser
                 End If
 
                 'average the two end points.'
-                SourceValues(TableIndex) = (SourceValues(TableIndex - 1) + SourceValues(FirstPageNumber)) / 2
+                SourceValues(TableIndex) = (SourceValues(TableIndex - 1) + SourceValues(NextRegular)) / 2
 
             End If
 
         Next TableIndex
 
-        For _searchIndex = 1 To MaxWidth
+        For _searchIndex = 1 To PointCount
 
             ObjectItems(_searchIndex) = SourceValues(_searchIndex)
 
@@ -156,13 +156,13 @@ Partial Friend NotInheritable Class ExpressionParser
 
         ' The values are copied first so that the weighted average reads unsmoothed neighbours;
         ' for example, 2, 4, 10 gives 5, and the two end points stay unchanged.
-        For _searchIndex = 1 To MaxWidth
+        For _searchIndex = 1 To PointCount
 
             ObjectItems(_searchIndex) = DeferredList(_searchIndex)
 
         Next _searchIndex
 
-        For _searchIndex = 2 To MaxWidth - 1
+        For _searchIndex = 2 To PointCount - 1
 
             DeferredList(_searchIndex) = 0.25R * ObjectItems(_searchIndex - 1) + 0.5R * ObjectItems(_searchIndex) + 0.25R * ObjectItems(_searchIndex + 1)
 
@@ -229,7 +229,7 @@ Partial Friend NotInheritable Class ExpressionParser
 
         ' Interior points take the median of themselves and their two neighbours, read from
         ' ObjectItems, so earlier results in this pass do not affect later points.
-        For _searchIndex = 2 To MaxWidth - 1
+        For _searchIndex = 2 To PointCount - 1
 
             Ratio = ObjectItems(_searchIndex - 1)
             Weight = ObjectItems(_searchIndex)
@@ -241,19 +241,19 @@ Partial Friend NotInheritable Class ExpressionParser
 
         Next _searchIndex
 
-        Ratio = ObjectItems(MaxWidth)
-        Weight = ObjectItems(MaxWidth - 1)
-        Opacity = 3 * ObjectItems(MaxWidth - 1) - 2 * ObjectItems(MaxWidth - 2)
+        Ratio = ObjectItems(PointCount)
+        Weight = ObjectItems(PointCount - 1)
+        Opacity = 3 * ObjectItems(PointCount - 1) - 2 * ObjectItems(PointCount - 2)
 
         ClampSlope()
 
-        DeferredList(MaxWidth) = Tolerance
+        DeferredList(PointCount) = Tolerance
 
         'Initialize for the convergence test.'
         Density = 0.0R
 
         'compute the difference between slopes.'
-        For _searchIndex = 1 To MaxWidth
+        For _searchIndex = 1 To PointCount
 
             'assign the error accumulator.'
             Density += NewLateBinding.LateGet(Nothing, GetType(Math), StringTable2.GetText(166521), New Object() {ObjectItems(_searchIndex) - DeferredList(_searchIndex)}, Nothing, Nothing, Nothing)
@@ -269,7 +269,7 @@ Partial Friend NotInheritable Class ExpressionParser
     ''' </summary>
     Private Sub RefineSlopes()
 
-        For _searchIndex = 1 To MaxWidth
+        For _searchIndex = 1 To PointCount
 
             ObjectItems(_searchIndex) = DeferredList(_searchIndex)
 
@@ -302,7 +302,7 @@ Partial Friend NotInheritable Class ExpressionParser
 
         End If
 
-        For _searchIndex = 3 To MaxWidth - 2
+        For _searchIndex = 3 To PointCount - 2
 
             If ObjectItems(_searchIndex) <> ObjectItems(_searchIndex + 1) Then
 
@@ -333,24 +333,24 @@ Partial Friend NotInheritable Class ExpressionParser
 
         Next _searchIndex
 
-        If ObjectItems(MaxWidth - 1) <> ObjectItems(MaxWidth - 2) Then
+        If ObjectItems(PointCount - 1) <> ObjectItems(PointCount - 2) Then
 
             Exit Sub
 
-        ElseIf (ObjectItems(MaxWidth) <= ObjectItems(MaxWidth - 1) And ObjectItems(MaxWidth - 2) <= ObjectItems(MaxWidth - 3)) OrElse (ObjectItems(MaxWidth) >= ObjectItems(MaxWidth - 1) And ObjectItems(MaxWidth - 2) >= ObjectItems(MaxWidth - 3)) Then
+        ElseIf (ObjectItems(PointCount) <= ObjectItems(PointCount - 1) And ObjectItems(PointCount - 2) <= ObjectItems(PointCount - 3)) OrElse (ObjectItems(PointCount) >= ObjectItems(PointCount - 1) And ObjectItems(PointCount - 2) >= ObjectItems(PointCount - 3)) Then
 
             Exit Sub
 
         End If
 
-        DeferredList(MaxWidth - 1) = ObjectItems(MaxWidth)
-        Ratio = ObjectItems(MaxWidth - 2)
-        Weight = ObjectItems(MaxWidth - 3)
-        Opacity = 3 * ObjectItems(MaxWidth - 3) - 2 * ObjectItems(MaxWidth - 4)
+        DeferredList(PointCount - 1) = ObjectItems(PointCount)
+        Ratio = ObjectItems(PointCount - 2)
+        Weight = ObjectItems(PointCount - 3)
+        Opacity = 3 * ObjectItems(PointCount - 3) - 2 * ObjectItems(PointCount - 4)
 
         ClampSlope()
 
-        DeferredList(MaxWidth - 2) = Tolerance
+        DeferredList(PointCount - 2) = Tolerance
 
     End Sub
 

@@ -43,10 +43,10 @@ Namespace Charting
         Private Tolerance As Double
         Private Weight As Double
         Private Ratio As Double
-        Private FirstPageNumber As Integer
-        Private LastPageNumber As Integer
-        Private MinWidth As Integer
-        Private MaxWidth As Integer
+        Private NextRegular As Integer
+        Private LastRegular As Integer
+        Private FirstRegular As Integer
+        Private PointCount As Integer
         Private ThresholdRatio As Double
         Private DecayRate As Double
         Private Gamma As Double
@@ -120,7 +120,7 @@ Namespace Charting
         Private ItemCount As Integer
         Private FormulaLength As Integer
         Private LagText As String
-        Private ResourceVersion As Integer
+        Private LeadingMissingCount As Integer
         Private RangeEndPos As Integer
         Private RangeCommaPos As Integer
         Private RangeLast As Integer
