@@ -178,37 +178,38 @@ Partial Friend NotInheritable Class ExpressionParser
 #Region " Private "
 
     ''' <summary>
-    ''' Sets Tolerance to the median of Ratio, Weight and Opacity; for example, 1, 5 and 3 give 3.
+    ''' Sets MedianResult to the median of MedianInput1, MedianInput2 and MedianInput3; for
+    ''' example, 1, 5 and 3 give 3.
     ''' </summary>
-    Private Sub ClampSlope()
+    Private Sub TakeMedianOfThree()
 
-        If Ratio <= Weight Then
+        If MedianInput1 <= MedianInput2 Then
 
-            If Weight <= Opacity Then
+            If MedianInput2 <= MedianInput3 Then
 
-                Tolerance = Weight
+                MedianResult = MedianInput2
 
-            ElseIf Ratio >= Opacity Then
+            ElseIf MedianInput1 >= MedianInput3 Then
 
-                Tolerance = Ratio
+                MedianResult = MedianInput1
 
             Else
 
-                Tolerance = Opacity
+                MedianResult = MedianInput3
 
             End If
 
-        ElseIf Weight >= Opacity Then
+        ElseIf MedianInput2 >= MedianInput3 Then
 
-            Tolerance = Weight
+            MedianResult = MedianInput2
 
-        ElseIf Ratio <= Opacity Then
+        ElseIf MedianInput1 <= MedianInput3 Then
 
-            Tolerance = Ratio
+            MedianResult = MedianInput1
 
         Else
 
-            Tolerance = Opacity
+            MedianResult = MedianInput3
 
         End If
 
@@ -217,37 +218,37 @@ Partial Friend NotInheritable Class ExpressionParser
 
     Private Sub ComputeSlopes()
 
-        Ratio = ObjectItems(1)
-        Weight = ObjectItems(2)
+        MedianInput1 = ObjectItems(1)
+        MedianInput2 = ObjectItems(2)
         ' The end value is the median of y1, y2 and the extrapolated 3*y2 - 2*y3; for example, y2
         ' = 4 and y3 = 6 give 0.
-        Opacity = 3 * ObjectItems(2) - 2 * ObjectItems(3)
+        MedianInput3 = 3 * ObjectItems(2) - 2 * ObjectItems(3)
 
-        ClampSlope()
+        TakeMedianOfThree()
 
-        DeferredList(1) = Tolerance
+        DeferredList(1) = MedianResult
 
         ' Interior points take the median of themselves and their two neighbours, read from
         ' ObjectItems, so earlier results in this pass do not affect later points.
         For _searchIndex = 2 To PointCount - 1
 
-            Ratio = ObjectItems(_searchIndex - 1)
-            Weight = ObjectItems(_searchIndex)
-            Opacity = ObjectItems(_searchIndex + 1)
+            MedianInput1 = ObjectItems(_searchIndex - 1)
+            MedianInput2 = ObjectItems(_searchIndex)
+            MedianInput3 = ObjectItems(_searchIndex + 1)
 
-            ClampSlope()
+            TakeMedianOfThree()
 
-            DeferredList(_searchIndex) = Tolerance
+            DeferredList(_searchIndex) = MedianResult
 
         Next _searchIndex
 
-        Ratio = ObjectItems(PointCount)
-        Weight = ObjectItems(PointCount - 1)
-        Opacity = 3 * ObjectItems(PointCount - 1) - 2 * ObjectItems(PointCount - 2)
+        MedianInput1 = ObjectItems(PointCount)
+        MedianInput2 = ObjectItems(PointCount - 1)
+        MedianInput3 = 3 * ObjectItems(PointCount - 1) - 2 * ObjectItems(PointCount - 2)
 
-        ClampSlope()
+        TakeMedianOfThree()
 
-        DeferredList(PointCount) = Tolerance
+        DeferredList(PointCount) = MedianResult
 
         'Initialize for the convergence test.'
         Density = 0.0R
@@ -292,13 +293,13 @@ Partial Friend NotInheritable Class ExpressionParser
 
             ' Reading ObjectItems(5) here relies on the five-point minimum checked in Prepare.
             DeferredList(2) = ObjectItems(1)
-            Ratio = ObjectItems(3)
-            Weight = ObjectItems(4)
-            Opacity = 3 * ObjectItems(4) - 2 * ObjectItems(5)
+            MedianInput1 = ObjectItems(3)
+            MedianInput2 = ObjectItems(4)
+            MedianInput3 = 3 * ObjectItems(4) - 2 * ObjectItems(5)
 
-            ClampSlope()
+            TakeMedianOfThree()
 
-            DeferredList(3) = Tolerance
+            DeferredList(3) = MedianResult
 
         End If
 
@@ -316,20 +317,20 @@ Partial Friend NotInheritable Class ExpressionParser
 
             ' Each half of the pair is recomputed with the end rule, extrapolated from its own
             ' side.
-            Ratio = ObjectItems(_searchIndex)
-            Weight = ObjectItems(_searchIndex - 1)
-            Opacity = 3 * ObjectItems(_searchIndex - 1) - 2 * ObjectItems(_searchIndex - 2)
+            MedianInput1 = ObjectItems(_searchIndex)
+            MedianInput2 = ObjectItems(_searchIndex - 1)
+            MedianInput3 = 3 * ObjectItems(_searchIndex - 1) - 2 * ObjectItems(_searchIndex - 2)
 
-            ClampSlope()
+            TakeMedianOfThree()
 
-            DeferredList(_searchIndex) = Tolerance
-            Ratio = ObjectItems(_searchIndex + 1)
-            Weight = ObjectItems(_searchIndex + 2)
-            Opacity = 3 * ObjectItems(_searchIndex + 2) - 2 * ObjectItems(_searchIndex + 3)
+            DeferredList(_searchIndex) = MedianResult
+            MedianInput1 = ObjectItems(_searchIndex + 1)
+            MedianInput2 = ObjectItems(_searchIndex + 2)
+            MedianInput3 = 3 * ObjectItems(_searchIndex + 2) - 2 * ObjectItems(_searchIndex + 3)
 
-            ClampSlope()
+            TakeMedianOfThree()
 
-            DeferredList(_searchIndex + 1) = Tolerance
+            DeferredList(_searchIndex + 1) = MedianResult
 
         Next _searchIndex
 
@@ -344,13 +345,13 @@ Partial Friend NotInheritable Class ExpressionParser
         End If
 
         DeferredList(PointCount - 1) = ObjectItems(PointCount)
-        Ratio = ObjectItems(PointCount - 2)
-        Weight = ObjectItems(PointCount - 3)
-        Opacity = 3 * ObjectItems(PointCount - 3) - 2 * ObjectItems(PointCount - 4)
+        MedianInput1 = ObjectItems(PointCount - 2)
+        MedianInput2 = ObjectItems(PointCount - 3)
+        MedianInput3 = 3 * ObjectItems(PointCount - 3) - 2 * ObjectItems(PointCount - 4)
 
-        ClampSlope()
+        TakeMedianOfThree()
 
-        DeferredList(PointCount - 2) = Tolerance
+        DeferredList(PointCount - 2) = MedianResult
 
     End Sub
 

@@ -39,10 +39,10 @@ Namespace Charting
         Private Threshold As Integer
         Private ScaleFactor As Double
         Private Resolution As Integer
-        Private Opacity As Double
-        Private Tolerance As Double
-        Private Weight As Double
-        Private Ratio As Double
+        Private MedianInput3 As Double
+        Private MedianResult As Double
+        Private MedianInput2 As Double
+        Private MedianInput1 As Double
         Private NextRegular As Integer
         Private LastRegular As Integer
         Private FirstRegular As Integer
