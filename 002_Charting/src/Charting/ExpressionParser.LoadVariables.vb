@@ -14,7 +14,7 @@ Namespace Charting
 			Dim showNotices, showExtraNotice As Boolean
 			Dim message As String
 			Try
-				ScanOffset = columnIndex
+				FormulaColumn = columnIndex
 				Formula = expression
 				QuietMode = quiet
 				status = 0
@@ -28,7 +28,7 @@ Namespace Charting
 				RandomSource.Seed(0)
 				ReDim ObjectItems(0)
 				ColumnLimit = ReportSettings.SortColumnIndex
-				ReDim TaggedObjects(ReportSettings.SortColumnIndex)
+				ReDim RowValues(ReportSettings.SortColumnIndex)
 				ReDim IndexList(ReportSettings.SortColumnIndex)
 				_errorMessage = ""
 				If ReportSettings.ParseMode = 0 Then
@@ -224,20 +224,20 @@ Namespace Charting
 					End If
 					For TableIndex = StartRow To EndRow
 						If UsedVarCount > 0 Then
-							ExportHelpers.ApplyRowValues(TableIndex, UsedVarCount, ExtraValues, TaggedObjects, TableCount)
-							If TableCount > 0 Then
+							ExportHelpers.ApplyRowValues(TableIndex, UsedVarCount, ExtraValues, RowValues, MissingCount)
+							If MissingCount > 0 Then
 								For AlignmentPadding = 1 To UsedVarCount
 									If ExtraValues(AlignmentPadding).IsMissing Then
 										' -1.7E+308 is the missing-value marker used throughout
 										' this loop.
-										TaggedObjects(ExtraValues(AlignmentPadding).VarNo) = -1.7E+308
+										RowValues(ExtraValues(AlignmentPadding).VarNo) = -1.7E+308
 									End If
 								Next
 							End If
 						End If
 						AlignmentPadding = 1
 						' This runs once per target variable. The lookup below is rebuilt from
-						' TaggedObjects each time, so a later target in the same row sees the
+						' RowValues each time, so a later target in the same row sees the
 						' values just computed for earlier ones.
 						Do While AlignmentPadding <= TargetCount
 							LookupCount = 0
@@ -248,7 +248,7 @@ Namespace Charting
 								If SectionRecords(TokenIndex).HeaderSize = 0 Then
 									LookupCount = LookupCount + 1
 									If TableIndex <= EndRow Then
-										LookupTable(LookupCount) = TaggedObjects(SectionRecords(TokenIndex).HeaderOffset)
+										LookupTable(LookupCount) = RowValues(SectionRecords(TokenIndex).HeaderOffset)
 									Else
 										LookupTable(LookupCount) = -1.7E+308
 									End If
@@ -256,7 +256,7 @@ Namespace Charting
 									For _searchIndex = SectionRecords(TokenIndex).HeaderOffset To SectionRecords(TokenIndex).HeaderSize
 										LookupCount = LookupCount + 1
 										If TableIndex <= EndRow Then
-											LookupTable(LookupCount) = TaggedObjects(_searchIndex)
+											LookupTable(LookupCount) = RowValues(_searchIndex)
 										Else
 											LookupTable(LookupCount) = -1.7E+308
 										End If
@@ -311,11 +311,11 @@ Namespace Charting
 								TokenIndex = TokenIndex + 1
 							Loop
 							' The last value pushed is the result of the whole expression.
-							TaggedObjects(SecondaryValues(AlignmentPadding).VarNo) = ValueStack(NextValueSlot - 1)
+							RowValues(SecondaryValues(AlignmentPadding).VarNo) = ValueStack(NextValueSlot - 1)
 							AlignmentPadding = AlignmentPadding + 1
 						Loop
 						' The row is stored only after every target has been computed.
-						ExportHelpers.WriteRowValues((TableIndex), TargetCount, SecondaryValues, TaggedObjects)
+						ExportHelpers.WriteRowValues((TableIndex), TargetCount, SecondaryValues, RowValues)
 						' Progress is reported every 1000 rows.
 						If TableIndex Mod 1000 = 0 Then
 							ExportHelpers.ShowStatus(StringTable2.GetText(521988) & SecondaryValues(1).VarNo & StringTable2.GetText(280973) & TableIndex, False, True)
@@ -336,7 +336,7 @@ Failed:
 			Cursor.Current = Cursors.Default
 			If showErrors Then
 				' The column label is cut to 20 characters before formatting.
-				message = StringTable2.GetText(266178) & FormatHelpers.FormatLabel(AppHelpers.Truncate(ReportSettings.ColumnLabels(ScanOffset), 20), False) & StringTable2.GetText(522251) & ScanOffset & StringTable2.GetText(522270)
+				message = StringTable2.GetText(266178) & FormatHelpers.FormatLabel(AppHelpers.Truncate(ReportSettings.ColumnLabels(FormulaColumn), 20), False) & StringTable2.GetText(522251) & FormulaColumn & StringTable2.GetText(522270)
 				message &= StringTable2.GetText(522291)
 				message &= StringTable2.GetText(269700)
 				message = message & StringTable2.GetText(522370) & expression & StringTable2.GetText(278581)

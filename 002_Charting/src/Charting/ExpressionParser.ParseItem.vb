@@ -291,7 +291,7 @@ Namespace Charting
             For i = 1 To ThrottleLimit
                 Formula = Replace(Formula, StringTable2.GetText(175864) & Format(i, StringTable2.GetText(505297)), FormatHelpers.FormatLiteral(KeyNames(i), False))
             Next i
-            ExtractValues(ScanOffset, Formula, _errorMessage)
+            ExtractValues(FormulaColumn, Formula, _errorMessage)
             If Len(_errorMessage) > 0 Then
                 Exit Sub
             End If

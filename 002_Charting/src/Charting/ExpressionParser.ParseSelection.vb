@@ -126,13 +126,13 @@ Namespace Charting
                     ReDim DeferredList(ColumnLimit)
                     TargetColumnNo = SecondaryValues(1).VarNo
                     For TableIndex = StartRow To EndRow
-                        Call ExportHelpers.ApplyRowValues(TableIndex, RowCount, ExtraValues, TaggedObjects, TableCount)
+                        Call ExportHelpers.ApplyRowValues(TableIndex, RowCount, ExtraValues, RowValues, MissingCount)
 
                         ' Slot 0 holds the row index, so a NewValue of 0 in the column-reference
                         ' case copies the row number.
                         DeferredList(0) = TableIndex
                         For ExtraIndex = 1 To RowCount
-                            DeferredList(ExtraValues(ExtraIndex).VarNo) = TaggedObjects(ExtraValues(ExtraIndex).VarNo)
+                            DeferredList(ExtraValues(ExtraIndex).VarNo) = RowValues(ExtraValues(ExtraIndex).VarNo)
                             ' -1.7E+308 is the missing-value marker used by every later
                             ' comparison.
                             If TableIndex > FilledRowCount Or ExtraValues(ExtraIndex).IsMissing Then DeferredList(ExtraValues(ExtraIndex).VarNo) = -1.7E+308
@@ -263,8 +263,8 @@ Namespace Charting
                         End If
                         ' The result goes into the target column, which is the first entry of
                         ' SecondaryValues.
-                        TaggedObjects(TargetColumnNo) = ResultValue
-                        Call ExportHelpers.WriteRowValues(TableIndex, 1, SecondaryValues, TaggedObjects)
+                        RowValues(TargetColumnNo) = ResultValue
+                        Call ExportHelpers.WriteRowValues(TableIndex, 1, SecondaryValues, RowValues)
                         ' Progress is reported every 1000 rows so that updates do not slow the
                         ' loop.
                         If TableIndex Mod 1000 = 0 Then

@@ -81,15 +81,15 @@ Partial Friend NotInheritable Class ExpressionParser
         End If
 
         For TableIndex = 1 To FilledRowCount
-            ExportHelpers.ApplyRowValues(TableIndex, MergedVarCount, TertiaryValues, TaggedObjects, TableCount)
+            ExportHelpers.ApplyRowValues(TableIndex, MergedVarCount, TertiaryValues, RowValues, MissingCount)
             For LineCount = 1 To ListVarCount
                 If FormVariant = 1 Then
                     ' Column-major order: each source column fills a block of FilledRowCount rows,
                     ' e.g. 4 rows, column 2, row 3 goes to 7.
-                    ObjectItems(TableIndex + (LineCount - 1) * FilledRowCount) = TaggedObjects(ListVars(LineCount).VarNo)
+                    ObjectItems(TableIndex + (LineCount - 1) * FilledRowCount) = RowValues(ListVars(LineCount).VarNo)
                 Else
                     ItemCount = ItemCount + 1
-                    ObjectItems(ItemCount) = TaggedObjects(ListVars(LineCount).VarNo)
+                    ObjectItems(ItemCount) = RowValues(ListVars(LineCount).VarNo)
                 End If
             Next LineCount
         Next TableIndex
@@ -107,13 +107,13 @@ Partial Friend NotInheritable Class ExpressionParser
             End If
             Select Case OutputMode
                 Case 0
-                    TaggedObjects(SecondaryValues(1).VarNo) = ObjectItems(TableIndex)
+                    RowValues(SecondaryValues(1).VarNo) = ObjectItems(TableIndex)
                 Case 2
-                    TaggedObjects(SecondaryValues(1).VarNo) = BlockCount
+                    RowValues(SecondaryValues(1).VarNo) = BlockCount
                 Case 1
-                    TaggedObjects(SecondaryValues(1).VarNo) = PositionInBlock
+                    RowValues(SecondaryValues(1).VarNo) = PositionInBlock
             End Select
-            ExportHelpers.WriteRowValues(TableIndex, 1, SecondaryValues, TaggedObjects)
+            ExportHelpers.WriteRowValues(TableIndex, 1, SecondaryValues, RowValues)
             If TableIndex Mod 1000 = 0 Then ExportHelpers.ShowStatus(StringTable2.GetText(523289) & SecondaryValues(1).VarNo & StringTable2.GetText(523310) & TableIndex, False, True)
         Next TableIndex
     End Sub
@@ -200,8 +200,8 @@ Partial Friend NotInheritable Class ExpressionParser
             ElseIf PositionInBlock = BlockLength Then
                 PositionInBlock = 0
             End If
-            ExportHelpers.ApplyRowValues(TableIndex, 1, ListVars, TaggedObjects, TableCount)
-            ObjectItems(TableIndex) = TaggedObjects(LineCount)
+            ExportHelpers.ApplyRowValues(TableIndex, 1, ListVars, RowValues, MissingCount)
+            ObjectItems(TableIndex) = RowValues(LineCount)
         Next TableIndex
 
         ' Both fills read ObjectItems, FilledRowCount, BlockLength and BlockCount as set above.
@@ -215,17 +215,17 @@ Partial Friend NotInheritable Class ExpressionParser
             For ItemCount = 1 To BlockLength
                 SourceRow = SourceRow + 1
                 If SourceRow <= FilledRowCount Then
-                    TaggedObjects(SecondaryValues(1).VarNo) = ObjectItems(SourceRow)
+                    RowValues(SecondaryValues(1).VarNo) = ObjectItems(SourceRow)
                 Else
                     ' Positions past the last data row get -1.7E+308, padding the final block to
                     ' full length.
-                    TaggedObjects(SecondaryValues(1).VarNo) = -1.7E+308
+                    RowValues(SecondaryValues(1).VarNo) = -1.7E+308
                 End If
                 ' Only the value at position PickedPosition of each block is written, as row
                 ' TableIndex, e.g. BlockLength 3, PickedPosition 2, 7 rows give source rows 2 and 5,
                 ' then the padding value. A PickedPosition above BlockLength writes nothing.
                 If ItemCount = PickedPosition Then
-                    ExportHelpers.WriteRowValues(TableIndex, 1, SecondaryValues, TaggedObjects)
+                    ExportHelpers.WriteRowValues(TableIndex, 1, SecondaryValues, RowValues)
                 End If
             Next ItemCount
             If TableIndex Mod 1000 = 0 Then ExportHelpers.ShowStatus(StringTable2.GetText(523289) & SecondaryValues(1).VarNo & StringTable2.GetText(523310) & TableIndex, False, True)

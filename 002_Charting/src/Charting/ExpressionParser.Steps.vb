@@ -3,12 +3,12 @@ Partial Friend NotInheritable Class ExpressionParser
 
     ''' <summary>
     ''' Sets the variables the formula writes (SecondaryValues(1..TargetCount)): the formula's
-    ''' own column, ScanOffset. Every form that writes rows reads its target from there.
+    ''' own column, FormulaColumn. Every form that writes rows reads its target from there.
     ''' </summary>
     Private Sub ClearExtracts()
         TargetCount = 1
         ReDim SecondaryValues(TargetCount)
-        SecondaryValues(1).VarNo = ScanOffset
+        SecondaryValues(1).VarNo = FormulaColumn
     End Sub
 
     ''' <summary>

@@ -43,14 +43,14 @@ Partial Friend NotInheritable Class ExpressionParser
                 SourcePosition = TableIndex + (ItemCount - 1) * BlockCount
 
                 If SourcePosition <= FilledRowCount Then
-                    TaggedObjects(SecondaryValues(1).VarNo) = ObjectItems(SourcePosition)
+                    RowValues(SecondaryValues(1).VarNo) = ObjectItems(SourcePosition)
                 Else
-                    TaggedObjects(SecondaryValues(1).VarNo) = -1.7E+308    'missing
+                    RowValues(SecondaryValues(1).VarNo) = -1.7E+308    'missing
                 End If
 
                 'Row by row !
                 If ItemCount = PickedPosition Then
-                    ExportHelpers.WriteRowValues(TableIndex, 1, SecondaryValues, TaggedObjects)
+                    ExportHelpers.WriteRowValues(TableIndex, 1, SecondaryValues, RowValues)
                 End If
 
             Next ItemCount
@@ -129,8 +129,8 @@ Partial Friend NotInheritable Class ExpressionParser
 
                 ExportHelpers.FillValueInfo(ExtraValues(1))
                 For TableIndex = 1 To RangeRowCount
-                    ExportHelpers.ApplyRowValues(TableIndex, 1, ExtraValues, TaggedObjects, TableCount)
-                    SourceValues(TableIndex) = TaggedObjects(ExtraValues(1).VarNo)
+                    ExportHelpers.ApplyRowValues(TableIndex, 1, ExtraValues, RowValues, MissingCount)
+                    SourceValues(TableIndex) = RowValues(ExtraValues(1).VarNo)
                 Next
 
                 'Program transform:
@@ -157,11 +157,11 @@ Partial Friend NotInheritable Class ExpressionParser
                 For TableIndex = 1 To RangeRowCount
                     'Write back file content 
                     If TableIndex <= j Then
-                        TaggedObjects(AlignmentPadding) = DeferredList(TableIndex)
+                        RowValues(AlignmentPadding) = DeferredList(TableIndex)
                     Else
-                        TaggedObjects(AlignmentPadding) = -1.7E+308
+                        RowValues(AlignmentPadding) = -1.7E+308
                     End If
-                    ExportHelpers.WriteRowValues(TableIndex, 1, ExtraValues, TaggedObjects)
+                    ExportHelpers.WriteRowValues(TableIndex, 1, ExtraValues, RowValues)
 
                     If TableIndex Mod 1000 = 0 Then
                         ExportHelpers.ShowStatus("Reading data " & ExtraValues(1).VarNo & " row " & TableIndex, False, True)

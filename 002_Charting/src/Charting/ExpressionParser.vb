@@ -135,7 +135,7 @@ Namespace Charting
         Private ColumnRefCount As Integer
         Private LookupCount As Integer
         Private AlignmentPadding As Integer
-        Private TableCount As Integer
+        Private MissingCount As Integer
         Private TableIndex As Integer
         ''' <summary>
         ''' Friend, unlike its neighbours, so any code in the assembly can read or overwrite this
@@ -172,7 +172,7 @@ Namespace Charting
         Private ObjectItems() As Object
         Private IndexList() As Integer
         Private LastFilledRows() As Integer
-        Private TaggedObjects() As Object
+        Private RowValues() As Object
         Private _currentValue As Object
         ''' <summary>
         ''' Friend like UsedVarCount, so other types in the assembly can replace this array or
@@ -203,7 +203,7 @@ Namespace Charting
         Private Tokens() As String
         Private LookupTable() As Object
         Private SectionRecords() As ImportSettings.SectionRecord
-        Private ScanOffset As Integer
+        Private FormulaColumn As Integer
         Private Formula As String
     End Class
 End Namespace
