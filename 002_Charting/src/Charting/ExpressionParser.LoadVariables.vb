@@ -210,10 +210,10 @@ Namespace Charting
 						savedNames(TokenIndex) = PostfixTokens(TokenIndex)
 					Next
 					If UsedVarCount > 0 Then
-						ReDim ExtraValues(UsedVarCount)
+						ReDim RowVars(UsedVarCount)
 						For _searchIndex = 1 To UsedVarCount
-							ExtraValues(_searchIndex).VarNo = UsedVarNumbers(_searchIndex)
-							ExtraValues(_searchIndex).InternalType = BRAVATRO.Enums._InternalType.TextOrNumeric
+							RowVars(_searchIndex).VarNo = UsedVarNumbers(_searchIndex)
+							RowVars(_searchIndex).InternalType = BRAVATRO.Enums._InternalType.TextOrNumeric
 						Next
 					End If
 					' An empty row range is reported as an error instead of silently writing
@@ -224,13 +224,13 @@ Namespace Charting
 					End If
 					For TableIndex = StartRow To EndRow
 						If UsedVarCount > 0 Then
-							ExportHelpers.ApplyRowValues(TableIndex, UsedVarCount, ExtraValues, RowValues, MissingCount)
+							ExportHelpers.ApplyRowValues(TableIndex, UsedVarCount, RowVars, RowValues, MissingCount)
 							If MissingCount > 0 Then
 								For AlignmentPadding = 1 To UsedVarCount
-									If ExtraValues(AlignmentPadding).IsMissing Then
+									If RowVars(AlignmentPadding).IsMissing Then
 										' -1.7E+308 is the missing-value marker used throughout
 										' this loop.
-										RowValues(ExtraValues(AlignmentPadding).VarNo) = -1.7E+308
+										RowValues(RowVars(AlignmentPadding).VarNo) = -1.7E+308
 									End If
 								Next
 							End If
@@ -311,14 +311,14 @@ Namespace Charting
 								TokenIndex = TokenIndex + 1
 							Loop
 							' The last value pushed is the result of the whole expression.
-							RowValues(SecondaryValues(AlignmentPadding).VarNo) = ValueStack(NextValueSlot - 1)
+							RowValues(TargetVars(AlignmentPadding).VarNo) = ValueStack(NextValueSlot - 1)
 							AlignmentPadding = AlignmentPadding + 1
 						Loop
 						' The row is stored only after every target has been computed.
-						ExportHelpers.WriteRowValues((TableIndex), TargetCount, SecondaryValues, RowValues)
+						ExportHelpers.WriteRowValues((TableIndex), TargetCount, TargetVars, RowValues)
 						' Progress is reported every 1000 rows.
 						If TableIndex Mod 1000 = 0 Then
-							ExportHelpers.ShowStatus(StringTable2.GetText(521988) & SecondaryValues(1).VarNo & StringTable2.GetText(280973) & TableIndex, False, True)
+							ExportHelpers.ShowStatus(StringTable2.GetText(521988) & TargetVars(1).VarNo & StringTable2.GetText(280973) & TableIndex, False, True)
 						End If
 					Next
 				End If

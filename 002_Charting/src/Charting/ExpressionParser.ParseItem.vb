@@ -72,12 +72,12 @@ Namespace Charting
                     End If
                     Conditions(ConditionIndex).NewValue = FirstColumn
                     Conditions(ConditionIndex).VarType = 2
-                    ' Every column reference adds an entry to ExtraValues starting at index 1, so
+                    ' Every column reference adds an entry to RowVars starting at index 1, so
                     ' element 0 stays unused.
-                    RowCount += 1
-                    ReDim Preserve ExtraValues(RowCount)
-                    ExtraValues(RowCount).VarNo = CInt(FirstColumn)
-                    ExtraValues(RowCount).InternalType = BRAVATRO.Enums._InternalType.Text
+                    RowVarCount += 1
+                    ReDim Preserve RowVars(RowVarCount)
+                    RowVars(RowVarCount).VarNo = CInt(FirstColumn)
+                    RowVars(RowVarCount).InternalType = BRAVATRO.Enums._InternalType.Text
                 ElseIf Left(RightSide, 1) = StringTable2.GetText(175864) Then
                     ' Takes the marker plus three digits. The digits are the KeyNames index, so a
                     ' three-digit value of 007 reads KeyNames(7).

@@ -64,7 +64,7 @@ Namespace Charting
                         Else
                             ReDim Conditions(ConditionCount)
                             Call FormulaHelpers.InitConditions(ConditionCount, Conditions)
-                            RowCount = 0
+                            RowVarCount = 0
                             For ConditionIndex = 1 To ConditionCount
                                 ConditionEnd = InStr(FormulaAsTyped, StringTable2.GetText(36886))
                                 ' Each condition runs up to the first closing text. At least two
@@ -101,9 +101,9 @@ Namespace Charting
 
                     ' The source column is appended after the parsed entries. This lets it take
                     ' part in the minimum below and get loaded for every row.
-                    RowCount += 1
-                    ReDim Preserve ExtraValues(RowCount)
-                    ExtraValues(RowCount) = ListVars(1)
+                    RowVarCount += 1
+                    ReDim Preserve RowVars(RowVarCount)
+                    RowVars(RowVarCount) = ListVars(1)
                     FilledRowCount = RangeRowCount
 
                     ' Indexed by VarNo, so no column number used here may exceed ColumnLimit.
@@ -112,8 +112,8 @@ Namespace Charting
                     ' FilledRowCount becomes the smallest last-filled row across all listed columns.
                     ' Rows past it count as missing, so a shorter column never yields a stale
                     ' value.
-                    For _searchIndex = 1 To RowCount
-                        VarNumber = ExtraValues(_searchIndex).VarNo
+                    For _searchIndex = 1 To RowVarCount
+                        VarNumber = RowVars(_searchIndex).VarNo
                         LastFilledRows(VarNumber) = ExportHelpers.FindLastFilledRow(VarNumber, RowLimit)
                         If _searchIndex = 1 Then
                             FilledRowCount = LastFilledRows(VarNumber)
@@ -124,18 +124,18 @@ Namespace Charting
 
                     ReDim ObjectItems(TargetCount)
                     ReDim DeferredList(ColumnLimit)
-                    TargetColumnNo = SecondaryValues(1).VarNo
+                    TargetColumnNo = TargetVars(1).VarNo
                     For TableIndex = StartRow To EndRow
-                        Call ExportHelpers.ApplyRowValues(TableIndex, RowCount, ExtraValues, RowValues, MissingCount)
+                        Call ExportHelpers.ApplyRowValues(TableIndex, RowVarCount, RowVars, RowValues, MissingCount)
 
                         ' Slot 0 holds the row index, so a NewValue of 0 in the column-reference
                         ' case copies the row number.
                         DeferredList(0) = TableIndex
-                        For ExtraIndex = 1 To RowCount
-                            DeferredList(ExtraValues(ExtraIndex).VarNo) = RowValues(ExtraValues(ExtraIndex).VarNo)
+                        For ExtraIndex = 1 To RowVarCount
+                            DeferredList(RowVars(ExtraIndex).VarNo) = RowValues(RowVars(ExtraIndex).VarNo)
                             ' -1.7E+308 is the missing-value marker used by every later
                             ' comparison.
-                            If TableIndex > FilledRowCount Or ExtraValues(ExtraIndex).IsMissing Then DeferredList(ExtraValues(ExtraIndex).VarNo) = -1.7E+308
+                            If TableIndex > FilledRowCount Or RowVars(ExtraIndex).IsMissing Then DeferredList(RowVars(ExtraIndex).VarNo) = -1.7E+308
                         Next ExtraIndex
                         SourceColumnNo = ListVars(1).VarNo
                         SourceValue = DeferredList(SourceColumnNo)
@@ -262,13 +262,13 @@ Namespace Charting
                             End If
                         End If
                         ' The result goes into the target column, which is the first entry of
-                        ' SecondaryValues.
+                        ' TargetVars.
                         RowValues(TargetColumnNo) = ResultValue
-                        Call ExportHelpers.WriteRowValues(TableIndex, 1, SecondaryValues, RowValues)
+                        Call ExportHelpers.WriteRowValues(TableIndex, 1, TargetVars, RowValues)
                         ' Progress is reported every 1000 rows so that updates do not slow the
                         ' loop.
                         If TableIndex Mod 1000 = 0 Then
-                            Call ExportHelpers.ShowStatus(StringTable2.GetText(523332) & SecondaryValues(1).VarNo & StringTable2.GetText(299420) & TableIndex, False, True)
+                            Call ExportHelpers.ShowStatus(StringTable2.GetText(523332) & TargetVars(1).VarNo & StringTable2.GetText(299420) & TableIndex, False, True)
                         End If
                     Next TableIndex
 

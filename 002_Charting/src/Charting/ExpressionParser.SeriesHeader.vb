@@ -46,7 +46,7 @@ Partial Friend NotInheritable Class ExpressionParser
         'SET VARLIST IN LIST ORDER
         ReDim TertiaryValues(ColumnLimit)
         MergedVarCount = 0
-        FormulaHelpers.MergeVarNumbers(MergedVarCount, TargetCount, SecondaryValues, TertiaryValues)
+        FormulaHelpers.MergeVarNumbers(MergedVarCount, TargetCount, TargetVars, TertiaryValues)
         FormulaHelpers.MergeVarNumbers(MergedVarCount, ListVarCount, ListVars, TertiaryValues)
 
         ReDim LastFilledRows(ColumnLimit)
@@ -107,14 +107,14 @@ Partial Friend NotInheritable Class ExpressionParser
             End If
             Select Case OutputMode
                 Case 0
-                    RowValues(SecondaryValues(1).VarNo) = ObjectItems(TableIndex)
+                    RowValues(TargetVars(1).VarNo) = ObjectItems(TableIndex)
                 Case 2
-                    RowValues(SecondaryValues(1).VarNo) = BlockCount
+                    RowValues(TargetVars(1).VarNo) = BlockCount
                 Case 1
-                    RowValues(SecondaryValues(1).VarNo) = PositionInBlock
+                    RowValues(TargetVars(1).VarNo) = PositionInBlock
             End Select
-            ExportHelpers.WriteRowValues(TableIndex, 1, SecondaryValues, RowValues)
-            If TableIndex Mod 1000 = 0 Then ExportHelpers.ShowStatus(StringTable2.GetText(523289) & SecondaryValues(1).VarNo & StringTable2.GetText(523310) & TableIndex, False, True)
+            ExportHelpers.WriteRowValues(TableIndex, 1, TargetVars, RowValues)
+            If TableIndex Mod 1000 = 0 Then ExportHelpers.ShowStatus(StringTable2.GetText(523289) & TargetVars(1).VarNo & StringTable2.GetText(523310) & TableIndex, False, True)
         Next TableIndex
     End Sub
 
@@ -215,20 +215,20 @@ Partial Friend NotInheritable Class ExpressionParser
             For ItemCount = 1 To BlockLength
                 SourceRow = SourceRow + 1
                 If SourceRow <= FilledRowCount Then
-                    RowValues(SecondaryValues(1).VarNo) = ObjectItems(SourceRow)
+                    RowValues(TargetVars(1).VarNo) = ObjectItems(SourceRow)
                 Else
                     ' Positions past the last data row get -1.7E+308, padding the final block to
                     ' full length.
-                    RowValues(SecondaryValues(1).VarNo) = -1.7E+308
+                    RowValues(TargetVars(1).VarNo) = -1.7E+308
                 End If
                 ' Only the value at position PickedPosition of each block is written, as row
                 ' TableIndex, e.g. BlockLength 3, PickedPosition 2, 7 rows give source rows 2 and 5,
                 ' then the padding value. A PickedPosition above BlockLength writes nothing.
                 If ItemCount = PickedPosition Then
-                    ExportHelpers.WriteRowValues(TableIndex, 1, SecondaryValues, RowValues)
+                    ExportHelpers.WriteRowValues(TableIndex, 1, TargetVars, RowValues)
                 End If
             Next ItemCount
-            If TableIndex Mod 1000 = 0 Then ExportHelpers.ShowStatus(StringTable2.GetText(523289) & SecondaryValues(1).VarNo & StringTable2.GetText(523310) & TableIndex, False, True)
+            If TableIndex Mod 1000 = 0 Then ExportHelpers.ShowStatus(StringTable2.GetText(523289) & TargetVars(1).VarNo & StringTable2.GetText(523310) & TableIndex, False, True)
         Next TableIndex
     End Sub
 End Class

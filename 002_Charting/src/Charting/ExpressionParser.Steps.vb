@@ -2,13 +2,13 @@ Namespace Charting
 Partial Friend NotInheritable Class ExpressionParser
 
     ''' <summary>
-    ''' Sets the variables the formula writes (SecondaryValues(1..TargetCount)): the formula's
+    ''' Sets the variables the formula writes (TargetVars(1..TargetCount)): the formula's
     ''' own column, FormulaColumn. Every form that writes rows reads its target from there.
     ''' </summary>
     Private Sub ClearExtracts()
         TargetCount = 1
-        ReDim SecondaryValues(TargetCount)
-        SecondaryValues(1).VarNo = FormulaColumn
+        ReDim TargetVars(TargetCount)
+        TargetVars(1).VarNo = FormulaColumn
     End Sub
 
     ''' <summary>

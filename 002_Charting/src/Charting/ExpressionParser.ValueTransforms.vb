@@ -43,21 +43,21 @@ Partial Friend NotInheritable Class ExpressionParser
                 SourcePosition = TableIndex + (ItemCount - 1) * BlockCount
 
                 If SourcePosition <= FilledRowCount Then
-                    RowValues(SecondaryValues(1).VarNo) = ObjectItems(SourcePosition)
+                    RowValues(TargetVars(1).VarNo) = ObjectItems(SourcePosition)
                 Else
-                    RowValues(SecondaryValues(1).VarNo) = -1.7E+308    'missing
+                    RowValues(TargetVars(1).VarNo) = -1.7E+308    'missing
                 End If
 
                 'Row by row !
                 If ItemCount = PickedPosition Then
-                    ExportHelpers.WriteRowValues(TableIndex, 1, SecondaryValues, RowValues)
+                    ExportHelpers.WriteRowValues(TableIndex, 1, TargetVars, RowValues)
                 End If
 
             Next ItemCount
 
             ' Progress is reported every 1000 rows to keep the interface responsive.
             If TableIndex Mod 1000 = 0 Then
-                ExportHelpers.ShowStatus("Reading data " & SecondaryValues(1).VarNo & " row " & TableIndex, False, True)
+                ExportHelpers.ShowStatus("Reading data " & TargetVars(1).VarNo & " row " & TableIndex, False, True)
             End If
 
         Next TableIndex
@@ -106,31 +106,31 @@ Partial Friend NotInheritable Class ExpressionParser
                 Return
             End If
 
-            ReDim ExtraValues(1)
+            ReDim RowVars(1)
 
             For LoopIndex = 1 To TargetCount
 
                 ' The source is read from the parsed variable, but the result goes to this
                 ' selected column, which is restored before writing back.
-                AlignmentPadding = SecondaryValues(LoopIndex).VarNo
+                AlignmentPadding = TargetVars(LoopIndex).VarNo
                 'Reset the temporary result variable(procedure independent):
-                ExtraValues(1) = TertiaryValues(LoopIndex)
+                RowVars(1) = TertiaryValues(LoopIndex)
                 Select Case CommandIndex
 
                     ' These transforms move or rank values without arithmetic, so text columns are
                     ' kept as text.
                     Case 44, 45, 48, 49
-                        ExtraValues(1).InternalType = _InternalType.TextOrNumeric
+                        RowVars(1).InternalType = _InternalType.TextOrNumeric
                 End Select
 
                 ' The arrays are 1-based and index 0 is unused.
                 ReDim DeferredList(RangeRowCount)
                 ReDim SourceValues(RangeRowCount)
 
-                ExportHelpers.FillValueInfo(ExtraValues(1))
+                ExportHelpers.FillValueInfo(RowVars(1))
                 For TableIndex = 1 To RangeRowCount
-                    ExportHelpers.ApplyRowValues(TableIndex, 1, ExtraValues, RowValues, MissingCount)
-                    SourceValues(TableIndex) = RowValues(ExtraValues(1).VarNo)
+                    ExportHelpers.ApplyRowValues(TableIndex, 1, RowVars, RowValues, MissingCount)
+                    SourceValues(TableIndex) = RowValues(RowVars(1).VarNo)
                 Next
 
                 'Program transform:
@@ -148,11 +148,11 @@ Partial Friend NotInheritable Class ExpressionParser
                 End Select
 
                 ' Rows after the last filled result row are written back as missing.
-                Dim j As Integer = ExportHelpers.FindLastFilledRow(ExtraValues(1).VarNo, RangeRowCount)
+                Dim j As Integer = ExportHelpers.FindLastFilledRow(RowVars(1).VarNo, RangeRowCount)
 
-                ExtraValues(1).VarNo = AlignmentPadding
+                RowVars(1).VarNo = AlignmentPadding
 
-                ExportHelpers.FillValueInfo(ExtraValues(1))
+                ExportHelpers.FillValueInfo(RowVars(1))
 
                 For TableIndex = 1 To RangeRowCount
                     'Write back file content 
@@ -161,10 +161,10 @@ Partial Friend NotInheritable Class ExpressionParser
                     Else
                         RowValues(AlignmentPadding) = -1.7E+308
                     End If
-                    ExportHelpers.WriteRowValues(TableIndex, 1, ExtraValues, RowValues)
+                    ExportHelpers.WriteRowValues(TableIndex, 1, RowVars, RowValues)
 
                     If TableIndex Mod 1000 = 0 Then
-                        ExportHelpers.ShowStatus("Reading data " & ExtraValues(1).VarNo & " row " & TableIndex, False, True)
+                        ExportHelpers.ShowStatus("Reading data " & RowVars(1).VarNo & " row " & TableIndex, False, True)
                     End If
 
                 Next TableIndex
@@ -261,7 +261,7 @@ Partial Friend NotInheritable Class ExpressionParser
     End Sub
 
     Private Sub CompactValidValues()
-        RankUtilities.SortValues(ExtraValues(1).DataType, RangeRowCount, SourceValues)
+        RankUtilities.SortValues(RowVars(1).DataType, RangeRowCount, SourceValues)
 
         ValidCount = 0 'Number of valid values in reconstructed variable.
 

@@ -26,7 +26,7 @@ Namespace Charting
         Private ConditionText As String
         Private ConditionEnd As Integer
         Private ConditionIndex As Integer
-        Private RowCount As Integer
+        Private RowVarCount As Integer
         Private ConditionCount As Integer
         Private ArgumentsLength As Integer
         Private SeparatorPos As Integer
@@ -166,9 +166,9 @@ Namespace Charting
         ''' </summary>
         Private Conditions() As ImportSettings.Condition
         Private ListVars() As ValueModule.ValueType
-        Private SecondaryValues() As ValueModule.ValueType
+        Private TargetVars() As ValueModule.ValueType
         Private TertiaryValues() As ValueModule.ValueType
-        Private ExtraValues() As ValueModule.ValueType
+        Private RowVars() As ValueModule.ValueType
         Private ObjectItems() As Object
         Private IndexList() As Integer
         Private LastFilledRows() As Integer
