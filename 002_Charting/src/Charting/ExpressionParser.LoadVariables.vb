@@ -59,7 +59,7 @@ Namespace Charting
 					If Len(_errorMessage) > 0 Then
 						GoTo Failed
 					End If
-					FormulaHelpers.SplitArgumentList(Formula, ThrottleLimit, KeyNames, FillCount, _errorMessage)
+					FormulaHelpers.SplitArgumentList(Formula, QuotedTextCount, KeyNames, FillCount, _errorMessage)
 					If Len(_errorMessage) > 0 Then
 						GoTo Failed
 					End If
@@ -178,17 +178,17 @@ Namespace Charting
 					' Every later exit except the one below ends with ResumeLayout, either at the
 					' end or under Failed.
 					AppContext.ChartFormFactory.ActiveForm().FpSpread1.SuspendLayout()
-					GroupCount = 0
+					UsesRangeVariable = 0
 					For _searchIndex = 1 To ReportSettings.VariableCount
 						If ReportSettings.Variables(_searchIndex).Kind = 1 Or ReportSettings.Variables(_searchIndex).Kind = 3 Then
 							OwnerName = StringTable2.GetText(521985) & ReportSettings.Variables(_searchIndex).Name
 							If InStr(Formula, OwnerName) <> 0 Then
-								GroupCount = 1
+								UsesRangeVariable = 1
 							End If
 						End If
 					Next
 					' Any reference to a Kind 1 or 3 variable switches to whole-range evaluation.
-					If GroupCount = 1 Then
+					If UsesRangeVariable = 1 Then
 						StartRow = 1
 						EndRow = ExportHelpers.GetLastDataRow()
 						RangeRowCount = EndRow
@@ -205,8 +205,8 @@ Namespace Charting
 					End If
 					' Snapshot of the postfix tokens. It is copied back before each target, so
 					' every evaluation starts from the same token list.
-					ReDim savedNames(ReserveIndex)
-					For TokenIndex = 1 To ReserveIndex
+					ReDim savedNames(LastPostfixIndex)
+					For TokenIndex = 1 To LastPostfixIndex
 						savedNames(TokenIndex) = PostfixTokens(TokenIndex)
 					Next
 					If UsedVarCount > 0 Then
@@ -263,7 +263,7 @@ Namespace Charting
 									Next
 								End If
 							Next
-							For TokenIndex = 1 To ReserveIndex
+							For TokenIndex = 1 To LastPostfixIndex
 								PostfixTokens(TokenIndex) = savedNames(TokenIndex)
 							Next
 							NextValueSlot = 1
@@ -272,7 +272,7 @@ Namespace Charting
 							' Postfix evaluation. Variable tokens take LookupTable entries
 							' strictly in order through LookupIndex, so the token order must match
 							' the order in which the table was filled.
-							Do While TokenIndex <= ReserveIndex
+							Do While TokenIndex <= LastPostfixIndex
 								CurrentToken = PostfixTokens(TokenIndex)
 								TokenKind = FormulaHelpers.ClassifyOperator(CurrentToken)
 								Select Case TokenKind

@@ -116,9 +116,9 @@ Partial Friend NotInheritable Class ExpressionParser
 		' To avoid double remove °°
 		If InStr(Formula, StringTable2.GetText(522956)) > 0 Then ' look for two °
             _searchIndex = InStr(Formula, StringTable2.GetText(522956))
-			' A second 522956 gives message 530. A single one resets Weights.
+			' A second 522956 gives message 530. A single one resets FunctionColumnValues.
 			If InStr(_searchIndex + 1, Formula, StringTable2.GetText(522956)) Then _errorMessage = ReportSettings.Messages(530) : Return
-			ReDim Weights(ColumnLimit)
+			ReDim FunctionColumnValues(ColumnLimit)
 		End If 
         Formula = FormatHelpers.ReplaceText(Formula, StringTable2.GetText(522965), StringTable2.GetText(521985))
 		FormulaLength = Len(Formula)

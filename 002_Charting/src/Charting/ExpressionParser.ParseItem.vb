@@ -288,7 +288,7 @@ Namespace Charting
             Dim i As Integer
             ' Replaces each marker plus formatted index with the literal form of KeyNames(i), in
             ' ascending order of i, before the expression is evaluated.
-            For i = 1 To ThrottleLimit
+            For i = 1 To QuotedTextCount
                 Formula = Replace(Formula, StringTable2.GetText(175864) & Format(i, StringTable2.GetText(505297)), FormatHelpers.FormatLiteral(KeyNames(i), False))
             Next i
             ExtractValues(FormulaColumn, Formula, _errorMessage)

@@ -43,7 +43,7 @@ Partial Friend NotInheritable Class ExpressionParser
     ''' slot NextValueSlot), as FormulaHelpers.EvaluateFunction does for the filter statements.
     ''' </summary>
     Private Sub EvaluateFunction()
-        FormulaHelpers.EvaluateFunction(ZoomLevel, CachedItem, CachedEntry, ActiveHandle, LastResult, LinkCount, TokenIndex, PostfixTokens, ValueStack, NextValueSlot, CurrentToken, _errorMessage, Weights, ThrottleOffset)
+        FormulaHelpers.EvaluateFunction(FunctionPos, FunctionArg1, FunctionArg2, FunctionArg3, FunctionArg4, FunctionArgCount, TokenIndex, PostfixTokens, ValueStack, NextValueSlot, CurrentToken, _errorMessage, FunctionColumnValues, EvalFlag)
     End Sub
 
 End Class

@@ -141,8 +141,8 @@ Partial Friend NotInheritable Class ExpressionParser
             End If
         Loop
         ' NextOutputSlot is one past the last output, so 3 output tokens give NextOutputSlot 4 and
-        ' ReserveIndex 2.
-        ReserveIndex = NextOutputSlot - 2
+        ' LastPostfixIndex 2.
+        LastPostfixIndex = NextOutputSlot - 2
     End Sub
 
     ''' <summary>

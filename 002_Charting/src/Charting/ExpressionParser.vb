@@ -32,7 +32,7 @@ Namespace Charting
         Private SeparatorPos As Integer
         Private BorderStyle As Integer
         Private Separator As String
-        Private ZoomLevel As Integer
+        Private FunctionPos As Integer
         Private Rotation As Integer
         Private Brightness As Integer
         Private Contrast As Integer
@@ -116,7 +116,7 @@ Namespace Charting
         Private ParenDepth As Integer
         Private AngleStart As Integer
         Private TaggedName As String
-        Private LinkCount As Integer
+        Private FunctionArgCount As Integer
         Private ItemCount As Integer
         Private FormulaLength As Integer
         Private LagText As String
@@ -143,16 +143,16 @@ Namespace Charting
         ''' </summary>
         Friend UsedVarCount As Integer
         Private TokenIndex As Integer
-        Private ReserveIndex As Integer
+        Private LastPostfixIndex As Integer
         Private OwnerName As String
         Private _searchIndex As Integer
-        Private GroupCount As Integer
+        Private UsesRangeVariable As Integer
         Private FormVariant As Integer
         Private FormulaAsTyped As String
-        Private ThrottleLimit As Integer
+        Private QuotedTextCount As Integer
         Private StartRow As Integer
         Private EndRow As Integer
-        Private ThrottleOffset As Integer
+        Private EvalFlag As Integer
         Private RowLimit As Integer
         Private RangeRowCount As Integer
         Private FillCount As Integer
@@ -179,11 +179,11 @@ Namespace Charting
         ''' change its elements in place.
         ''' </summary>
         Friend UsedVarNumbers() As Integer
-        Private Weights() As Object
-        Private CachedItem As Object
-        Private CachedEntry As Object
-        Private ActiveHandle As Object
-        Private LastResult As Object
+        Private FunctionColumnValues() As Object
+        Private FunctionArg1 As Object
+        Private FunctionArg2 As Object
+        Private FunctionArg3 As Object
+        Private FunctionArg4 As Object
         Private FallbackValue As Object
         Private ResultValue As Object
         Private ValueStack() As Object
