@@ -26,19 +26,19 @@ Partial Friend NotInheritable Class GridBuilder
                 ReportPrinter.AddSection(100, 34, PageCounter, SectionLists)
                 Printout.SectionTitle = SectionTitles(34)
                 ColumnCount2 = WideColumns
-                ColumnCount = ExtraRows + 1
+                ColumnCount = EnteredCount + 1
                 Call InitializeShiftedOrdering()
             Case 4
                 ReportPrinter.AddSection(101, 35, PageCounter, SectionLists)
                 Printout.SectionTitle = SectionTitles(35)
                 ColumnCount2 = WideColumns
-                ColumnCount = ExtraRows
+                ColumnCount = EnteredCount
                 Call InitializeOrdering()
             Case 5
                 ReportPrinter.AddSection(102, 36, PageCounter, SectionLists)
                 Printout.SectionTitle = SectionTitles(36)
                 ColumnCount2 = WideColumns
-                ColumnCount = ExtraRows
+                ColumnCount = EnteredCount
                 Call InitializeOrdering()
             Case 6
                 ReportPrinter.AddSection(103, 37, PageCounter, SectionLists)
@@ -48,13 +48,13 @@ Partial Friend NotInheritable Class GridBuilder
                 ReportPrinter.AddSection(104, 38, PageCounter, SectionLists)
                 Printout.SectionTitle = SectionTitles(38)
                 ColumnCount2 = MaxIndex
-                ColumnCount = ExtraRows + 1
+                ColumnCount = EnteredCount + 1
                 Call InitializeShiftedOrdering()
             Case 8
                 ReportPrinter.AddSection(105, 39, PageCounter, SectionLists)
                 Printout.SectionTitle = SectionTitles(39)
                 ColumnCount2 = MaxIndex
-                ColumnCount = ExtraRows + 1
+                ColumnCount = EnteredCount + 1
                 Call InitializeShiftedOrdering()
             Case 9
                 ReportPrinter.AddSection(106, 40, PageCounter, SectionLists)
@@ -100,8 +100,8 @@ Partial Friend NotInheritable Class GridBuilder
 
         ' The title is added to the notes even when there are no rows to fill or print.
         RichTextHelper.AppendNote(Panel.RichTextBox_Notes, Printout.SectionTitle)
-        ' The grid is filled and printed only when ExtraRows is positive.
-        If ExtraRows > 0 Then
+        ' The grid is filled and printed only when EnteredCount is positive.
+        If EnteredCount > 0 Then
             Call FillGrid()
         End If
 
@@ -133,7 +133,7 @@ Partial Friend NotInheritable Class GridBuilder
         Printout.RowsPerCell = 1
         Printout.UnderlineNextToLast = 0
 
-        If (ExtraRows > 0) Then
+        If (EnteredCount > 0) Then
             Call MatrixPrinter.PrintMatrix(Printout, Cells, PageType)
         End If
     End Sub

@@ -31,7 +31,7 @@ Partial Friend NotInheritable Class GridBuilder
 
         _remainingFraction = 1.0# - _stepRatio
 
-        _fNumerator = _remainingFraction * (Defaults(0) - _activeRowCount - ExtraRows)
+        _fNumerator = _remainingFraction * (GroupCounts(0) - _activeRowCount - EnteredCount)
         If _fNumerator < 0.0# Then _fNumerator = 0.0#
         _fDenominator = _stepRatio * _activeRowCount
 
@@ -45,7 +45,7 @@ Partial Friend NotInheritable Class GridBuilder
 
         If _fDenominator >= ReportSettings.Tolerance Then
             _fRatio = _fNumerator / _fDenominator
-            _fProbability = 1 - MathHelper2.FProbability(_fRatio, _activeRowCount, Defaults(0) - _activeRowCount - ExtraRows)
+            _fProbability = 1 - MathHelper2.FProbability(_fRatio, _activeRowCount, GroupCounts(0) - _activeRowCount - EnteredCount)
         Else
             _fRatio = 999.0#
             _fProbability = 0.0#

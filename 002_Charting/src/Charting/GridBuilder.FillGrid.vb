@@ -28,7 +28,7 @@ Partial Friend NotInheritable Class GridBuilder
 					_cellText = RowNames(Buffer(ColumnCursor))
 				Case 6, 11
 					' In layouts 6 and 11 the last row is a summary row labelled from
-					' SectionTitles and filled from Defaults instead of the table.
+					' SectionTitles and filled from GroupCounts instead of the table.
 					If ColumnCursor < ColumnCount Then
 						_cellText = RowNames(Buffer(ColumnCursor))
 					Else
@@ -102,7 +102,7 @@ Partial Friend NotInheritable Class GridBuilder
 						Cells(ColumnCursor + 1, ColumnIndex + 1 - 1) = FormatHelpers.FormatNumber(_rowAccumulator, StringTable2.GetText(802553))
 					Case 5
 						_cellAccumulator = 0.0#
-						For PivotIndex = 1 To ExtraRows
+						For PivotIndex = 1 To EnteredCount
 							MatrixPrinter.ComputeBlockPosition(Buffer(PivotIndex), Buffer(PivotIndex), _idxA, _idxB)
 							_valueSquared = MatrixB(_idxA, _idxB)
 							NormB = MatrixB(_idxA, _idxB)
@@ -111,7 +111,7 @@ Partial Friend NotInheritable Class GridBuilder
 							MatrixPrinter.ComputeBlockPosition(Buffer(ColumnCursor), Buffer(ColumnCursor), _idxA, _idxB)
 							NormX = MatrixB(_idxA, _idxB)
 							' Each pivot's scaled factor is weighted by its correlation with the
-							' row variable and summed over the first ExtraRows variables.
+							' row variable and summed over the first EnteredCount variables.
 							_term = Factors(PivotIndex, ColumnIndex) * Math.Sqrt(_valueSquared / ScaleB)
 							_normalized = _rowAccumulator / Math.Sqrt(NormX * NormB)
 							_cellAccumulator = _cellAccumulator + _term * _normalized
@@ -124,13 +124,13 @@ Partial Friend NotInheritable Class GridBuilder
 							If ColumnCursor < ColumnCount Then
 								_rowAccumulator = LookupTable(ColumnMap(ColumnIndex), Buffer(ColumnCursor))
 							Else
-								_rowAccumulator = Defaults(ColumnMap(ColumnIndex))
+								_rowAccumulator = GroupCounts(ColumnMap(ColumnIndex))
 							End If
 						Else
 							If ColumnCursor < ColumnCount Then
 								_rowAccumulator = LookupTable(0, Buffer(ColumnCursor))
 							Else
-								_rowAccumulator = Defaults(0)
+								_rowAccumulator = GroupCounts(0)
 							End If
 						End If
 						Cells(ColumnCursor + 1, ColumnIndex + 1 - 1) = _rowAccumulator
@@ -163,10 +163,10 @@ Partial Friend NotInheritable Class GridBuilder
 							Cells(ColumnCursor + 1, ColumnIndex + 1 - 1) = FormatHelpers.FormatNumber(_rowAccumulator, StringTable2.GetText(802553))
 						End If
 					Case 10
-						' Factors row 0 is the constant term; rows 1 to ExtraRows multiply the
+						' Factors row 0 is the constant term; rows 1 to EnteredCount multiply the
 						' lookup values taken in InputOrder.
 						_rowAccumulator = Factors(0, ColumnIndex)
-						For PivotIndex = 1 To ExtraRows
+						For PivotIndex = 1 To EnteredCount
 							_rowAccumulator = _rowAccumulator + LookupTable(Buffer(ColumnCursor), InputOrder(PivotIndex)) * Factors(PivotIndex, ColumnIndex)
 						Next PivotIndex
 						Cells(ColumnCursor + 1, ColumnIndex + 1 - 1) = _rowAccumulator
@@ -175,13 +175,13 @@ Partial Friend NotInheritable Class GridBuilder
 							If ColumnCursor < ColumnCount Then
 								_rowAccumulator = LookupB(ColumnMap(ColumnIndex), Buffer(ColumnCursor))
 							Else
-								_rowAccumulator = Defaults(ColumnMap(ColumnIndex))
+								_rowAccumulator = GroupCounts(ColumnMap(ColumnIndex))
 							End If
 						Else
 							If ColumnCursor < ColumnCount Then
 								_rowAccumulator = LookupB(0, Buffer(ColumnCursor))
 							Else
-								_rowAccumulator = Defaults(0)
+								_rowAccumulator = GroupCounts(0)
 							End If
 						End If
 						Cells(ColumnCursor + 1, ColumnIndex + 1 - 1) = _rowAccumulator

@@ -28,7 +28,7 @@ Partial Friend NotInheritable Class GridBuilder
             Case 17
                 For g = 1 To WideColumns
                     Totals(g) = Factors(0, g)
-                    For k = 1 To ExtraRows
+                    For k = 1 To EnteredCount
                         Totals(g) = Totals(g) + _varValues(_factors(InputOrder(k)).Var.VarNo) * Factors(k, g)
                     Next k
                 Next g

@@ -10,7 +10,7 @@ Partial Friend NotInheritable Class GridBuilder
         Dim siDuCap As Short
         RichTextHelper.AppendNote(Panel.RichTextBox_Notes, SectionTitles(91))
 
-        ReDim Defaults(MaxIndex)
+        ReDim GroupCounts(MaxIndex)
         ReDim LookupTable(MaxIndex, _columnTotal)
         ReDim _scores(MaxIndex)
         ReDim _groupSums(MaxIndex)
@@ -36,8 +36,8 @@ Partial Friend NotInheritable Class GridBuilder
                     _subjects(_subjectCount).MissingState = _missingState
                     _subjects(_subjectCount).AlleleIndex = _actualGroup
                     If _missingState = 0 Then
-                        Defaults(_actualGroup) = Defaults(_actualGroup) + 1
-                        Defaults(0) = Defaults(0) + 1
+                        GroupCounts(_actualGroup) = GroupCounts(_actualGroup) + 1
+                        GroupCounts(0) = GroupCounts(0) + 1
                         For InnerStep = 1 To _columnTotal
                             _currentValue = CDbl(_varValues(_factors(InnerStep).Var.VarNo))
                             LookupTable(_actualGroup, InnerStep) = LookupTable(_actualGroup, InnerStep) + _currentValue
@@ -54,11 +54,11 @@ Partial Friend NotInheritable Class GridBuilder
         End If
         ReDim Preserve _subjects(_subjectCount)
         For _rowIndex = 0 To MaxIndex
-            If Defaults(_rowIndex) > 0 Then
+            If GroupCounts(_rowIndex) > 0 Then
                 For InnerStep = 1 To _columnTotal
                     ' Sums become means here. A group with no complete rows is skipped to avoid
                     ' dividing by zero.
-                    LookupTable(_rowIndex, InnerStep) = LookupTable(_rowIndex, InnerStep) / Defaults(_rowIndex)
+                    LookupTable(_rowIndex, InnerStep) = LookupTable(_rowIndex, InnerStep) / GroupCounts(_rowIndex)
                 Next InnerStep
             End If
         Next _rowIndex
@@ -66,12 +66,12 @@ Partial Friend NotInheritable Class GridBuilder
         ' MaxIndex shrinks.
         siDuCap = CShort(MaxIndex)
         For PivotIndex = 1 To siDuCap
-            If Defaults(PivotIndex) = 0 Then
+            If GroupCounts(PivotIndex) = 0 Then
                 For InnerStep = PivotIndex + 1 To MaxIndex
                     _previousIndex = InnerStep - 1
                     ColumnLabels(_previousIndex) = ColumnLabels(InnerStep)
                     _groupInfo(1, _previousIndex) = _groupInfo(1, InnerStep)
-                    Defaults(_previousIndex) = Defaults(InnerStep)
+                    GroupCounts(_previousIndex) = GroupCounts(InnerStep)
                     For _outerColIndex = 1 To _columnTotal
                         LookupTable(_previousIndex, _outerColIndex) = LookupTable(InnerStep, _outerColIndex)
                     Next _outerColIndex
@@ -115,7 +115,7 @@ Partial Friend NotInheritable Class GridBuilder
         For _rowIndex = 0 To MaxIndex
             ' A group with 5 rows and squared deviations summing to 8 gets an SD of sqrt(8/4) =
             ' 1.414. Groups with fewer than 2 rows get 0.
-            _groupDf = Defaults(_rowIndex) - 1.0R
+            _groupDf = GroupCounts(_rowIndex) - 1.0R
             If _groupDf > 0.0R Then
                 For InnerStep = 1 To _columnTotal
                     LookupB(_rowIndex, InnerStep) = Math.Sqrt(LookupB(_rowIndex, InnerStep) / _groupDf)
@@ -129,16 +129,16 @@ Partial Friend NotInheritable Class GridBuilder
         _activeRowCount = MaxIndex - 1
         ' The last group is the reference. Its weight 1/n goes into every pair of the other
         ' groups.
-        _inverseCount = 1.0R / Defaults(MaxIndex)
+        _inverseCount = 1.0R / GroupCounts(MaxIndex)
         ReDim _basisMatrix(MaxIndex, _columnTotal)
         For _rowIndex = 1 To _activeRowCount
             For InnerStep = 1 To _columnTotal
                 ' n_g times (group mean minus grand mean), for every group except the last.
-                _basisMatrix(_rowIndex, InnerStep) = Defaults(_rowIndex) * (LookupTable(_rowIndex, InnerStep) - LookupTable(0, InnerStep))
+                _basisMatrix(_rowIndex, InnerStep) = GroupCounts(_rowIndex) * (LookupTable(_rowIndex, InnerStep) - LookupTable(0, InnerStep))
             Next InnerStep
         Next _rowIndex
         ReDim _limitValues(_columnTotal)
-        Offset = Defaults(0)
+        Offset = GroupCounts(0)
         ScaleA = _activeRowCount
         ' This is the within-group degrees of freedom, N - k. For example, 30 rows in 3 groups
         ' gives 27.
@@ -155,7 +155,7 @@ Partial Friend NotInheritable Class GridBuilder
                             ' Group deviations sum to zero when weighted by n_g. This weight lets
                             ' the last group's term be rebuilt, so NormB comes out as the
                             ' between-group sum of squares.
-                            If InnerStep = PivotIndex Then _weight = _weight + 1.0R / Defaults(InnerStep)
+                            If InnerStep = PivotIndex Then _weight = _weight + 1.0R / GroupCounts(InnerStep)
                             NormB = NormB + _basisMatrix(InnerStep, _rowIndex) * _basisMatrix(PivotIndex, _outerColIndex) * _weight
                         Next PivotIndex
                     Next InnerStep
@@ -164,7 +164,7 @@ Partial Friend NotInheritable Class GridBuilder
                     Weights2(_cellRow, _cellColumn) = Values(_cellRow, _cellColumn) - NormB
                     ' The within covariance is set only when N > k. Otherwise those cells stay
                     ' zero.
-                    If Defaults(0) > MaxIndex Then
+                    If GroupCounts(0) > MaxIndex Then
                         Factors2(_cellRow, _cellColumn) = Weights2(_cellRow, _cellColumn) / ScaleB
                     End If
                 End If

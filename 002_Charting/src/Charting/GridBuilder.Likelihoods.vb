@@ -27,7 +27,7 @@ Namespace Charting
             RichTextHelper.AppendNote(Panel.RichTextBox_Notes, SectionTitles(90))
             ' Clears the table before the early exit, so with no extra rows it stays all zeros.
             ReDim ClassificationCounts(MaxIndex, MaxIndex)
-            If ExtraRows = 0 Then
+            If EnteredCount = 0 Then
                 Exit Sub
             End If
             For _subjectIndex = 1 To _subjectCount

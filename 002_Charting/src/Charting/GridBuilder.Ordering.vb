@@ -100,9 +100,9 @@ Partial Friend NotInheritable Class GridBuilder
         IsFactored = 1
     End Sub
     Private Sub LoadOrdering()
-        ColumnCount2 = ExtraRows
-        ColumnCount = ExtraRows
-        ' Slot 0 is unused, and InputOrder must have at least ExtraRows+1 elements.
+        ColumnCount2 = EnteredCount
+        ColumnCount = EnteredCount
+        ' Slot 0 is unused, and InputOrder must have at least EnteredCount+1 elements.
         ReDim ColumnMap(ColumnCount2), Buffer(ColumnCount)
 
         For ColumnIndex = 1 To ColumnCount2
@@ -136,7 +136,7 @@ Partial Friend NotInheritable Class GridBuilder
     End Sub
     Private Sub ResizeAndInitialize()
         ColumnCount2 = MaxIndex + 1
-        ColumnCount = ExtraRows + 1
+        ColumnCount = EnteredCount + 1
         ReDim ColumnMap(ColumnCount2), Buffer(ColumnCount)
 
         For ColumnIndex = 1 To ColumnCount2

@@ -161,7 +161,7 @@ Partial Friend NotInheritable Class GridBuilder
 
     Private Sub RunReport()
 
-        If ExtraRows = 0 Then Exit Sub
+        If EnteredCount = 0 Then Exit Sub
         ' The style is 7 plus the item count. Without layout 13, more subjects than MaxItems
         ' prints nothing.
         If Layout = 13 Then
@@ -211,7 +211,7 @@ Partial Friend NotInheritable Class GridBuilder
                 ' Layouts up to 14 take their values from StartVariables. Higher layouts load the
                 ' subject's row and then format it.
                 If Layout <= 14 Then
-                    If ExtraRows > 0 Then Call StartVariables()
+                    If EnteredCount > 0 Then Call StartVariables()
                 Else
                     Call ExportHelpers.ApplyRowValues(_subjects(_subjectIndex).obsIndex, _targetIndex, _arguments, _varValues, _missingState)
                     FormatVariables()

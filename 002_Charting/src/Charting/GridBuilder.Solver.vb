@@ -36,19 +36,19 @@ Partial Friend NotInheritable Class GridBuilder
     '
     Private Sub InitializeSolver()
         RichTextHelper.AppendNote(Panel.RichTextBox_Notes, SectionTitles(88))
-        Call MatrixPrinter.ComputeBlockPosition(ExtraRows, (ExtraRows), _rowCount, _columnCount)
-        If _activeRowCount < ExtraRows Then
+        Call MatrixPrinter.ComputeBlockPosition(EnteredCount, (EnteredCount), _rowCount, _columnCount)
+        If _activeRowCount < EnteredCount Then
             WideColumns = _activeRowCount
         Else
-            WideColumns = ExtraRows
+            WideColumns = EnteredCount
         End If
-        ReDim _diagonalValues(ExtraRows)
-        ReDim Factors(ExtraRows, ExtraRows)
+        ReDim _diagonalValues(EnteredCount)
+        ReDim Factors(EnteredCount, EnteredCount)
         ReDim _workMatrix(_rowCount, _columnCount)
-        ReDim _scaledMatrix(ExtraRows, ExtraRows)
+        ReDim _scaledMatrix(EnteredCount, EnteredCount)
         '
-        For _rowIndex = 1 To ExtraRows
-            For InnerStep = _rowIndex To ExtraRows
+        For _rowIndex = 1 To EnteredCount
+            For InnerStep = _rowIndex To EnteredCount
                 ' Source cells are looked up through InputOrder, but targets use loop positions,
                 ' so the working matrix is in selection order and row 0 of LookupTable must be
                 ' read through InputOrder too.
@@ -59,11 +59,11 @@ Partial Friend NotInheritable Class GridBuilder
         Next _rowIndex
         ' _workMatrix is reset after this call because the next block adds into it and relies on
         ' ReDim zeroing every cell.
-        Call MatrixPrinter.EigenDecompose(ExtraRows, 0, _workMatrix, _diagonalValues, _scaledMatrix)
+        Call MatrixPrinter.EigenDecompose(EnteredCount, 0, _workMatrix, _diagonalValues, _scaledMatrix)
         ReDim _workMatrix(_rowCount, _columnCount)
         '
-        For _rowIndex = 1 To ExtraRows
-            For InnerStep = 1 To ExtraRows
+        For _rowIndex = 1 To EnteredCount
+            For InnerStep = 1 To EnteredCount
                 If _diagonalValues(InnerStep) > ReportSettings.Tolerance Then
                     ' Dividing each eigenvector by the square root of its eigenvalue whitens the
                     ' basis. Eigenvalues at or below tolerance zero the column instead, which
@@ -75,14 +75,14 @@ Partial Friend NotInheritable Class GridBuilder
             Next InnerStep
         Next _rowIndex
         '
-        For _rowIndex = 1 To ExtraRows
+        For _rowIndex = 1 To EnteredCount
             ' Only pairs with InnerStep >= _rowIndex are visited, so each symmetric cell is
             ' accumulated once.
-            For InnerStep = _rowIndex To ExtraRows
+            For InnerStep = _rowIndex To EnteredCount
                 Call MatrixPrinter.ComputeBlockPosition(_rowIndex, InnerStep, UpdateRow, UpdateColumn)
-                For _outerColIndex = 1 To ExtraRows
+                For _outerColIndex = 1 To EnteredCount
                     _cellAccumulator = 0.0#
-                    For PivotIndex = 1 To ExtraRows
+                    For PivotIndex = 1 To EnteredCount
                         Call MatrixPrinter.ComputeBlockPosition(InputOrder(_outerColIndex), InputOrder(PivotIndex), _otherRow, _otherColumn)
                         ' The difference matrix is divided by ScaleA, so eigenvalues from the
                         ' second decomposition carry a ScaleA/ScaleB factor that is restored
@@ -94,13 +94,13 @@ Partial Friend NotInheritable Class GridBuilder
             Next InnerStep
         Next _rowIndex
         ' Factors was zeroed by ReDim at the top, which this accumulation depends on.
-        ReDim _inverseMatrix(ExtraRows, ExtraRows)
-        Call MatrixPrinter.EigenDecompose(ExtraRows, 0, _workMatrix, _diagonalValues, _inverseMatrix)
+        ReDim _inverseMatrix(EnteredCount, EnteredCount)
+        Call MatrixPrinter.EigenDecompose(EnteredCount, 0, _workMatrix, _diagonalValues, _inverseMatrix)
         ReDim _workMatrix(0, 0)
         '
-        For _rowIndex = 1 To ExtraRows
-            For InnerStep = 1 To ExtraRows
-                For PivotIndex = 1 To ExtraRows
+        For _rowIndex = 1 To EnteredCount
+            For InnerStep = 1 To EnteredCount
+                For PivotIndex = 1 To EnteredCount
                     ' Mapping the second eigenvectors back through the whitened basis gives
                     ' coefficients in terms of the selected variables.
                     Factors(_rowIndex, InnerStep) = Factors(_rowIndex, InnerStep) + _scaledMatrix(_rowIndex, PivotIndex) * _inverseMatrix(PivotIndex, InnerStep)
@@ -108,9 +108,9 @@ Partial Friend NotInheritable Class GridBuilder
             Next InnerStep
         Next _rowIndex
         '
-        For _rowIndex = 1 To ExtraRows
+        For _rowIndex = 1 To EnteredCount
             _rowAccumulator = 0.0#
-            For PivotIndex = 1 To ExtraRows
+            For PivotIndex = 1 To EnteredCount
                 _rowAccumulator = _rowAccumulator + LookupTable(0, InputOrder(PivotIndex)) * Factors(PivotIndex, _rowIndex)
             Next PivotIndex
             ' Row 0 holds the constant, chosen so each function is zero at the point given by row
@@ -123,7 +123,7 @@ Partial Friend NotInheritable Class GridBuilder
         '
         _totalSum = 0.0#
         _productAccumulator = 1.0#
-        For _rowIndex = 1 To ExtraRows
+        For _rowIndex = 1 To EnteredCount
             ' An eigenvalue below tolerance counts as 0, adding nothing to the sum and a factor of
             ' 1 to the product.
             If _diagonalValues(_rowIndex) < ReportSettings.Tolerance Then
@@ -152,15 +152,15 @@ Partial Friend NotInheritable Class GridBuilder
                 Next PivotIndex
             End If
         Next _rowIndex
-        ' Guards the division by Defaults(0) below. On failure the method returns with Weights
+        ' Guards the division by GroupCounts(0) below. On failure the method returns with Weights
         ' only partly filled.
-        If Defaults(0) < 1 Then
+        If GroupCounts(0) < 1 Then
             _errorMessage = SectionTitles(30)
             Return
         End If
         '
         For PivotIndex = 1 To _activeRowCount
-            Weights(PivotIndex, 0) = Defaults(PivotIndex) / Defaults(0)
+            Weights(PivotIndex, 0) = GroupCounts(PivotIndex) / GroupCounts(0)
             For InnerStep = 1 To _columnTotal
                 If VisitState(InnerStep) = 1 Then
                     Weights(PivotIndex, 0) = Weights(PivotIndex, 0) - Weights(PivotIndex, InnerStep) * LookupTable(0, InnerStep)
@@ -191,7 +191,7 @@ Partial Friend NotInheritable Class GridBuilder
                 Next PivotIndex
             End If
         Next _rowIndex
-        If Defaults(0) < 1 Then
+        If GroupCounts(0) < 1 Then
             _errorMessage = SectionTitles(30)
             Return
         End If

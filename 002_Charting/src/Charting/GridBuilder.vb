@@ -31,8 +31,8 @@ Partial Friend NotInheritable Class GridBuilder
     Private _maxEnterF As Double 'oldt
     Private _minRemoveF As Double 'newt
     Private _sectionCount As Integer 'ksav
-    Private Defaults() As Integer 'itmct
-    Private ExtraRows As Integer 'slen
+    Private GroupCounts() As Integer 'itmct
+    Private EnteredCount As Integer 'slen
     Private _activeRowCount As Integer 'sren
     Private _stageIndex As Integer 'cnrt
     Private _columnTotal As Integer 'nvt
@@ -94,18 +94,18 @@ Partial Friend NotInheritable Class GridBuilder
         _maxEnterF = 0
         _minRemoveF = 1.0E+30
 
-        ExtraRows = 0
+        EnteredCount = 0
 
         ' This count must be complete before the second loop, which uses it in the degrees of
         ' freedom.
         For _rowIndex = 1 To _columnTotal
 
-            If VisitState(_rowIndex) = 1 Then ExtraRows = ExtraRows + 1
+            If VisitState(_rowIndex) = 1 Then EnteredCount = EnteredCount + 1
 
         Next _rowIndex
 
         PageType.FirstSectionTitle = 1
-        If ExtraRows <> 0 Then
+        If EnteredCount <> 0 Then
 
             For _rowIndex = 1 To _columnTotal
 
@@ -168,10 +168,10 @@ Partial Friend NotInheritable Class GridBuilder
                 ' a remaining fraction of 0.25.
                 _remainingFraction = 29.0! / 29.0! - _stepRatio
 
-                ' The multiplier is the residual degrees of freedom, and it uses ExtraRows from
+                ' The multiplier is the residual degrees of freedom, and it uses EnteredCount from
                 ' the counting loop above. If the fraction or the degrees of freedom are negative,
                 ' the result is clamped to 0 below.
-                _fNumerator = _remainingFraction * (Defaults(0) - _activeRowCount - ExtraRows - 1)
+                _fNumerator = _remainingFraction * (GroupCounts(0) - _activeRowCount - EnteredCount - 1)
 
                 If _fNumerator < 0.0! Then _fNumerator = 0.0!
                 _fDenominator = _stepRatio * _activeRowCount
@@ -190,7 +190,7 @@ Partial Friend NotInheritable Class GridBuilder
                     ' demand of 5. A ratio of 0.75 with 3 active rows gives a capacity of 2.25, so
                     ' the F-style ratio is about 2.22.
                     _fRatio = _fNumerator / _fDenominator
-                    _fProbability = 1 - MathHelper2.FProbability(_fRatio, _activeRowCount, Defaults(0) - _activeRowCount - ExtraRows - 1)
+                    _fProbability = 1 - MathHelper2.FProbability(_fRatio, _activeRowCount, GroupCounts(0) - _activeRowCount - EnteredCount - 1)
 
                 Else
 
@@ -321,7 +321,7 @@ Partial Friend NotInheritable Class GridBuilder
 
         'Find out how many non_basic columns there are and set up array which indicates their positions.
 
-        ExtraRows = 0
+        EnteredCount = 0
         _finalRatio = 1.0#
 
         ' Sized to _columnTotal so every flagged row fits. Positions are 1-based.
@@ -329,14 +329,14 @@ Partial Friend NotInheritable Class GridBuilder
         For _rowIndex = 1 To _columnTotal
 
             If VisitState(_rowIndex) = 1 Then
-                ExtraRows = ExtraRows + 1
-                InputOrder(ExtraRows) = _rowIndex
+                EnteredCount = EnteredCount + 1
+                InputOrder(EnteredCount) = _rowIndex
             End If
         Next _rowIndex
 
         'next calculate the inverse matrix for the pivot
 
-        If ExtraRows >= 1 Then
+        If EnteredCount >= 1 Then
 
             ' The solver runs only when at least one row is flagged.
             InitializeSolver()
