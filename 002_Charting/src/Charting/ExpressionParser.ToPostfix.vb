@@ -153,11 +153,11 @@ Partial Friend NotInheritable Class ExpressionParser
         ' in this routine, we parse a constant and put it in our token list
         Dim validChars As String
         validChars = ResourceStrings.GetString(171998) + Tolerances.Separator + ResourceStrings.GetString(523240)
-        RetryCount = Len(Formula)
+        ScanLimit = Len(Formula)
         NextChar = Mid(Formula, FormulaPos + 1, 1)
         ' Past the end, Mid returns "" and InStr with an empty search string returns 1. The length
         ' check is therefore what ends the loop at the end of the text.
-        Do While InStr(validChars, NextChar) > 0 And RetryCount >= FormulaPos
+        Do While InStr(validChars, NextChar) > 0 And ScanLimit >= FormulaPos
             TokenText = TokenText + NextChar
             FormulaPos = FormulaPos + 1
             ' This character also pulls the following character into the constant, whether or not

@@ -81,7 +81,7 @@ Namespace Charting
         Private ListText As String
         Private FullLength As Integer
         Private ProfileName As String
-        Private RetryCount As Integer
+        Private ScanLimit As Integer
         Private TokenPrecedence As Integer
         Private StackedOperator As String
         Private StackedIndex As Integer
