@@ -9,7 +9,7 @@ Partial Friend NotInheritable Class ExpressionParser
 
     Private Sub Prepare()
 
-        ' SourceValues and DeferredList are indexed 1 to PointCount, so both need at least PointCount + 1
+        ' SourceValues and WorkValues are indexed 1 to PointCount, so both need at least PointCount + 1
         ' entries; index 0 is unused.
         PointCount = RangeRowCount
 
@@ -158,13 +158,13 @@ Partial Friend NotInheritable Class ExpressionParser
         ' for example, 2, 4, 10 gives 5, and the two end points stay unchanged.
         For _searchIndex = 1 To PointCount
 
-            ObjectItems(_searchIndex) = DeferredList(_searchIndex)
+            ObjectItems(_searchIndex) = WorkValues(_searchIndex)
 
         Next _searchIndex
 
         For _searchIndex = 2 To PointCount - 1
 
-            DeferredList(_searchIndex) = 0.25R * ObjectItems(_searchIndex - 1) + 0.5R * ObjectItems(_searchIndex) + 0.25R * ObjectItems(_searchIndex + 1)
+            WorkValues(_searchIndex) = 0.25R * ObjectItems(_searchIndex - 1) + 0.5R * ObjectItems(_searchIndex) + 0.25R * ObjectItems(_searchIndex + 1)
 
         Next _searchIndex
 
@@ -226,7 +226,7 @@ Partial Friend NotInheritable Class ExpressionParser
 
         TakeMedianOfThree()
 
-        DeferredList(1) = MedianResult
+        WorkValues(1) = MedianResult
 
         ' Interior points take the median of themselves and their two neighbours, read from
         ' ObjectItems, so earlier results in this pass do not affect later points.
@@ -238,7 +238,7 @@ Partial Friend NotInheritable Class ExpressionParser
 
             TakeMedianOfThree()
 
-            DeferredList(_searchIndex) = MedianResult
+            WorkValues(_searchIndex) = MedianResult
 
         Next _searchIndex
 
@@ -248,7 +248,7 @@ Partial Friend NotInheritable Class ExpressionParser
 
         TakeMedianOfThree()
 
-        DeferredList(PointCount) = MedianResult
+        WorkValues(PointCount) = MedianResult
 
         'Initialize for the convergence test.'
         Density = 0.0R
@@ -257,7 +257,7 @@ Partial Friend NotInheritable Class ExpressionParser
         For _searchIndex = 1 To PointCount
 
             'assign the error accumulator.'
-            Density += NewLateBinding.LateGet(Nothing, GetType(Math), StringTable2.GetText(166521), New Object() {ObjectItems(_searchIndex) - DeferredList(_searchIndex)}, Nothing, Nothing, Nothing)
+            Density += NewLateBinding.LateGet(Nothing, GetType(Math), StringTable2.GetText(166521), New Object() {ObjectItems(_searchIndex) - WorkValues(_searchIndex)}, Nothing, Nothing, Nothing)
 
         Next _searchIndex
 
@@ -265,14 +265,14 @@ Partial Friend NotInheritable Class ExpressionParser
 
 
     ''' <summary>
-    ''' One more pass of running medians: the last pass's result (DeferredList) becomes the input
+    ''' One more pass of running medians: the last pass's result (WorkValues) becomes the input
     ''' (ObjectItems) and ComputeSlopes smooths it again, leaving in Density how much it changed.
     ''' </summary>
     Private Sub RefineSlopes()
 
         For _searchIndex = 1 To PointCount
 
-            ObjectItems(_searchIndex) = DeferredList(_searchIndex)
+            ObjectItems(_searchIndex) = WorkValues(_searchIndex)
 
         Next _searchIndex
 
@@ -292,14 +292,14 @@ Partial Friend NotInheritable Class ExpressionParser
         Else
 
             ' Reading ObjectItems(5) here relies on the five-point minimum checked in Prepare.
-            DeferredList(2) = ObjectItems(1)
+            WorkValues(2) = ObjectItems(1)
             MedianInput1 = ObjectItems(3)
             MedianInput2 = ObjectItems(4)
             MedianInput3 = 3 * ObjectItems(4) - 2 * ObjectItems(5)
 
             TakeMedianOfThree()
 
-            DeferredList(3) = MedianResult
+            WorkValues(3) = MedianResult
 
         End If
 
@@ -323,14 +323,14 @@ Partial Friend NotInheritable Class ExpressionParser
 
             TakeMedianOfThree()
 
-            DeferredList(_searchIndex) = MedianResult
+            WorkValues(_searchIndex) = MedianResult
             MedianInput1 = ObjectItems(_searchIndex + 1)
             MedianInput2 = ObjectItems(_searchIndex + 2)
             MedianInput3 = 3 * ObjectItems(_searchIndex + 2) - 2 * ObjectItems(_searchIndex + 3)
 
             TakeMedianOfThree()
 
-            DeferredList(_searchIndex + 1) = MedianResult
+            WorkValues(_searchIndex + 1) = MedianResult
 
         Next _searchIndex
 
@@ -344,14 +344,14 @@ Partial Friend NotInheritable Class ExpressionParser
 
         End If
 
-        DeferredList(PointCount - 1) = ObjectItems(PointCount)
+        WorkValues(PointCount - 1) = ObjectItems(PointCount)
         MedianInput1 = ObjectItems(PointCount - 2)
         MedianInput2 = ObjectItems(PointCount - 3)
         MedianInput3 = 3 * ObjectItems(PointCount - 3) - 2 * ObjectItems(PointCount - 4)
 
         TakeMedianOfThree()
 
-        DeferredList(PointCount - 2) = MedianResult
+        WorkValues(PointCount - 2) = MedianResult
 
     End Sub
 

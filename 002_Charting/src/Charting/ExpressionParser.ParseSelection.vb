@@ -123,22 +123,22 @@ Namespace Charting
                     Next _searchIndex
 
                     ReDim ObjectItems(TargetCount)
-                    ReDim DeferredList(ColumnLimit)
+                    ReDim WorkValues(ColumnLimit)
                     TargetColumnNo = TargetVars(1).VarNo
                     For TableIndex = StartRow To EndRow
                         Call ExportHelpers.ApplyRowValues(TableIndex, RowVarCount, RowVars, RowValues, MissingCount)
 
                         ' Slot 0 holds the row index, so a NewValue of 0 in the column-reference
                         ' case copies the row number.
-                        DeferredList(0) = TableIndex
+                        WorkValues(0) = TableIndex
                         For ExtraIndex = 1 To RowVarCount
-                            DeferredList(RowVars(ExtraIndex).VarNo) = RowValues(RowVars(ExtraIndex).VarNo)
+                            WorkValues(RowVars(ExtraIndex).VarNo) = RowValues(RowVars(ExtraIndex).VarNo)
                             ' -1.7E+308 is the missing-value marker used by every later
                             ' comparison.
-                            If TableIndex > FilledRowCount Or RowVars(ExtraIndex).IsMissing Then DeferredList(RowVars(ExtraIndex).VarNo) = -1.7E+308
+                            If TableIndex > FilledRowCount Or RowVars(ExtraIndex).IsMissing Then WorkValues(RowVars(ExtraIndex).VarNo) = -1.7E+308
                         Next ExtraIndex
                         SourceColumnNo = ListVars(1).VarNo
-                        SourceValue = DeferredList(SourceColumnNo)
+                        SourceValue = WorkValues(SourceColumnNo)
                         ' CInt of a Boolean gives -1 or 0. The test "If Not IsNumericValue" relies on
                         ' exactly those two values.
                         IsNumericValue = CInt(IsNumeric(SourceValue))
@@ -161,7 +161,7 @@ Namespace Charting
                         End If
                         ' This is the fallback for a present value. A case-2 condition replaces it
                         ' and keeps scanning, so it only applies when no later condition matches.
-                        FallbackValue = DeferredList(SourceColumnNo)
+                        FallbackValue = WorkValues(SourceColumnNo)
                         For LoopIndex = 1 To ConditionCount
                             LowerMatched = 0
                             UpperMatched = 0
@@ -185,7 +185,7 @@ Namespace Charting
                                             Case 1
                                                 FallbackValue = Conditions(LoopIndex).NewValue
                                             Case 2
-                                                FallbackValue = DeferredList(CInt(Conditions(LoopIndex).NewValue))
+                                                FallbackValue = WorkValues(CInt(Conditions(LoopIndex).NewValue))
                                             Case Else
                                                 FallbackValue = -1.7E+308
                                         End Select
@@ -245,7 +245,7 @@ Namespace Charting
                                     Case 1
                                         ResultValue = Conditions(LoopIndex).NewValue
                                     Case 2
-                                        ResultValue = DeferredList(CInt(Conditions(LoopIndex).NewValue))
+                                        ResultValue = WorkValues(CInt(Conditions(LoopIndex).NewValue))
                                     Case Else
                                         ResultValue = -1.7E+308
                                 End Select

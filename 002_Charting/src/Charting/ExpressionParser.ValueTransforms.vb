@@ -124,7 +124,7 @@ Partial Friend NotInheritable Class ExpressionParser
                 End Select
 
                 ' The arrays are 1-based and index 0 is unused.
-                ReDim DeferredList(RangeRowCount)
+                ReDim WorkValues(RangeRowCount)
                 ReDim SourceValues(RangeRowCount)
 
                 ExportHelpers.FillValueInfo(RowVars(1))
@@ -157,7 +157,7 @@ Partial Friend NotInheritable Class ExpressionParser
                 For TableIndex = 1 To RangeRowCount
                     'Write back file content 
                     If TableIndex <= j Then
-                        RowValues(AlignmentPadding) = DeferredList(TableIndex)
+                        RowValues(AlignmentPadding) = WorkValues(TableIndex)
                     Else
                         RowValues(AlignmentPadding) = -1.7E+308
                     End If
@@ -172,7 +172,7 @@ Partial Friend NotInheritable Class ExpressionParser
             Next LoopIndex
 
             ' The buffers are shrunk only after every variable has been processed.
-            ReDim DeferredList(0)
+            ReDim WorkValues(0)
             ReDim SourceValues(0)
 
         End If
@@ -191,13 +191,13 @@ Partial Friend NotInheritable Class ExpressionParser
 
         For TableIndex = 1 To LagLength
             'Store an empty value for the first LagLength rows
-            DeferredList(TableIndex) = -1.7E+308
+            WorkValues(TableIndex) = -1.7E+308
 
         Next TableIndex
 
         For TableIndex = LagLength + 1 To RangeRowCount
             ' With a lag of 2, row 3 takes row 1 and rows 1 and 2 are missing.
-            DeferredList(TableIndex) = SourceValues(TableIndex - LagLength)
+            WorkValues(TableIndex) = SourceValues(TableIndex - LagLength)
         Next TableIndex
     End Sub
 
@@ -212,13 +212,13 @@ Partial Friend NotInheritable Class ExpressionParser
 
         For TableIndex = RangeRowCount - LagLength + 1 To RangeRowCount
             'Store an empty value for the last LagLength rows
-            DeferredList(TableIndex) = -1.7E+308
+            WorkValues(TableIndex) = -1.7E+308
 
         Next TableIndex
 
         For TableIndex = 1 To RangeRowCount - LagLength
             ' With a lead of 2 over 5 rows, row 1 takes row 3 and rows 4 and 5 are missing.
-            DeferredList(TableIndex) = SourceValues(TableIndex + LagLength)
+            WorkValues(TableIndex) = SourceValues(TableIndex + LagLength)
         Next TableIndex
     End Sub
 
@@ -233,7 +233,7 @@ Partial Friend NotInheritable Class ExpressionParser
 
         For TableIndex = 1 To LagLength
             'Store an empty value for the first LagLength rows
-            DeferredList(TableIndex) = -1.7E+308
+            WorkValues(TableIndex) = -1.7E+308
         Next TableIndex
 
         ' The window holds the LagLength rows ending at TableIndex. Starting at LagLength
@@ -255,7 +255,7 @@ Partial Friend NotInheritable Class ExpressionParser
                 ' A window with no valid values gives a missing result, not zero.
                 Density = -1.7E+308
             End If
-            DeferredList(TableIndex) = Density
+            WorkValues(TableIndex) = Density
         Next TableIndex
 
     End Sub
@@ -291,18 +291,18 @@ Partial Friend NotInheritable Class ExpressionParser
                 ValidCount += 1
                 ' Valid values are packed upward in their original order, e.g. 5, missing, 7
                 ' becomes 5, 7, missing.
-                DeferredList(ValidCount) = SourceValues(TableIndex)
+                WorkValues(ValidCount) = SourceValues(TableIndex)
             End If
         Next TableIndex
 
         'In the rest fields there are the remainings of original data vector:
         For TableIndex = ValidCount + 1 To RangeRowCount
-            DeferredList(TableIndex) = -1.7E+308
+            WorkValues(TableIndex) = -1.7E+308
         Next TableIndex
     End Sub
 
     ' The rank, normal-score and standardizing transforms. Like the other program transforms they
-    ' read the variable from SourceValues(1..RangeRowCount) and write the result to DeferredList; a missing
+    ' read the variable from SourceValues(1..RangeRowCount) and write the result to WorkValues; a missing
     ' value (-1.7E+308, text or empty) stays missing and is left out of the ranks and the moments.
 
     ''' <summary>Reads the valid numbers of SourceValues: their values and rows, 1-based.</summary>
@@ -311,7 +311,7 @@ Partial Friend NotInheritable Class ExpressionParser
         ReDim values(RangeRowCount)
         ReDim rows(RangeRowCount)
         For row As Integer = 1 To RangeRowCount
-            DeferredList(row) = -1.7E+308
+            WorkValues(row) = -1.7E+308
             Select Case VarType(SourceValues(row))
                 Case VariantType.Short, VariantType.Integer, VariantType.Long, _
                      VariantType.Single, VariantType.Double, VariantType.Decimal
@@ -354,7 +354,7 @@ Partial Friend NotInheritable Class ExpressionParser
         Dim n As Integer = CollectValidNumbers(values, rows)
         Dim ranks() As Double = AverageRanks(n, values)
         For k As Integer = 1 To n
-            DeferredList(rows(k)) = ranks(k)
+            WorkValues(rows(k)) = ranks(k)
         Next k
     End Sub
 
@@ -367,7 +367,7 @@ Partial Friend NotInheritable Class ExpressionParser
         Dim n As Integer = CollectValidNumbers(values, rows)
         Dim ranks() As Double = AverageRanks(n, values)
         For k As Integer = 1 To n
-            DeferredList(rows(k)) = MathHelper2.InverseNormal((ranks(k) - 0.375) / (n + 0.25))
+            WorkValues(rows(k)) = MathHelper2.InverseNormal((ranks(k) - 0.375) / (n + 0.25))
         Next k
     End Sub
 
@@ -392,7 +392,7 @@ Partial Friend NotInheritable Class ExpressionParser
         Dim sd As Double = Math.Sqrt(ss / (n - 1))
         If sd = 0 Then Return
         For k As Integer = 1 To n
-            DeferredList(rows(k)) = (values(k) - mean) / sd
+            WorkValues(rows(k)) = (values(k) - mean) / sd
         Next k
     End Sub
 #End Region

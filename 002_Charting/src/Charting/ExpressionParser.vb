@@ -189,7 +189,7 @@ Namespace Charting
         Private ValueStack() As Object
         Private SourceValues() As Object
         Private CallbackList() As Object
-        Private DeferredList() As Object
+        Private WorkValues() As Object
         Private SourceValue As Object
         ''' <summary>
         ''' This is a separate array from ListVars. Assigning one array variable to another
