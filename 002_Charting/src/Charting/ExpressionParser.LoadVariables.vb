@@ -14,21 +14,21 @@ Namespace Charting
 			Dim showNotices, showExtraNotice As Boolean
 			Dim message As String
 			Try
-				ScanOffset = columnIndex
-				DefaultLabel = expression
-				IsReady = quiet
+				FormulaColumn = columnIndex
+				Formula = expression
+				QuietMode = quiet
 				status = 0
-				SocketPort = 2000
-				ReDim ItemQueue(SocketPort)
-				ReDim ValueNames(SocketPort)
-				ReDim TagNames(SocketPort)
-				ReDim ColumnNames(SocketPort)
-				ReDim LookupTable(SocketPort)
-				ReDim SectionRecords(SocketPort)
+				TokenCapacity = 2000
+				ReDim ValueStack(TokenCapacity)
+				ReDim OperatorStack(TokenCapacity)
+				ReDim PostfixTokens(TokenCapacity)
+				ReDim Tokens(TokenCapacity)
+				ReDim LookupTable(TokenCapacity)
+				ReDim SectionRecords(TokenCapacity)
 				RandomSource.Seed(0)
 				ReDim ObjectItems(0)
-				SocketTimeout = ReportSettings.SortColumnIndex
-				ReDim TaggedObjects(ReportSettings.SortColumnIndex)
+				ColumnLimit = ReportSettings.SortColumnIndex
+				ReDim RowValues(ReportSettings.SortColumnIndex)
 				ReDim IndexList(ReportSettings.SortColumnIndex)
 				_errorMessage = ""
 				If ReportSettings.ParseMode = 0 Then
@@ -39,74 +39,74 @@ Namespace Charting
 				End If
 				If ReportSettings.ParseMode = 1 Then
 					FillCount = 0
-					WeightIndex = 0
+					RowLimit = 0
 					' A 0 for firstRow or lastRow means "from row 1" or "to the last row". For
-					' example, rows 5 to 20 give FillLevel 16.
+					' example, rows 5 to 20 give RangeRowCount 16.
 					If firstRow = 0 Then
-						ThrottleCount = 1
+						StartRow = 1
 					Else
-						ThrottleCount = firstRow
+						StartRow = firstRow
 					End If
 					If lastRow = 0 Then
-						ThrottleWindow = ExportHelpers.GetLastDataRow()
-						FillLevel = ThrottleWindow
+						EndRow = ExportHelpers.GetLastDataRow()
+						RangeRowCount = EndRow
 					Else
-						ThrottleWindow = lastRow
-						FillLevel = ThrottleWindow - ThrottleCount + 1
+						EndRow = lastRow
+						RangeRowCount = EndRow - StartRow + 1
 					End If
-					WeightIndex = ThrottleWindow
-					FormulaHelpers.ReplaceNamedRanges(DefaultLabel, _errorMessage)
+					RowLimit = EndRow
+					FormulaHelpers.ReplaceNamedRanges(Formula, _errorMessage)
 					If Len(_errorMessage) > 0 Then
 						GoTo Failed
 					End If
-					FormulaHelpers.SplitArgumentList(DefaultLabel, ThrottleLimit, KeyNames, FillCount, _errorMessage)
+					FormulaHelpers.SplitArgumentList(Formula, QuotedTextCount, KeyNames, FillCount, _errorMessage)
 					If Len(_errorMessage) > 0 Then
 						GoTo Failed
 					End If
-					DefaultLabel = FormatHelpers.ReplaceText(DefaultLabel, StringTable2.GetText(268984), StringTable2.GetText(37187))
-					DefaultLabel = FormatHelpers.ReplaceText(DefaultLabel, StringTable2.GetText(175684), StringTable2.GetText(36886))
-					DefaultLabel = FormatHelpers.ReplaceText(DefaultLabel, StringTable2.GetText(268981), StringTable2.GetText(37187))
-					DefaultLabel = FormatHelpers.ReplaceText(DefaultLabel, StringTable2.GetText(177008), StringTable2.GetText(36886))
-					' BackupPath keeps the user's casing. All later InStr checks run on the
+					Formula = FormatHelpers.ReplaceText(Formula, StringTable2.GetText(268984), StringTable2.GetText(37187))
+					Formula = FormatHelpers.ReplaceText(Formula, StringTable2.GetText(175684), StringTable2.GetText(36886))
+					Formula = FormatHelpers.ReplaceText(Formula, StringTable2.GetText(268981), StringTable2.GetText(37187))
+					Formula = FormatHelpers.ReplaceText(Formula, StringTable2.GetText(177008), StringTable2.GetText(36886))
+					' FormulaAsTyped keeps the user's casing. All later InStr checks run on the
 					' uppercased copy.
-					BackupPath = Trim(DefaultLabel)
-					DefaultLabel = UCase(Trim(DefaultLabel))
-					FormatHelpers.RemoveChars(DefaultLabel, StringTable2.GetText(50052))
+					FormulaAsTyped = Trim(Formula)
+					Formula = UCase(Trim(Formula))
+					FormatHelpers.RemoveChars(Formula, StringTable2.GetText(50052))
 					' A formula that is empty after cleanup returns with status 0, writes nothing
 					' and shows no message.
-					If DefaultLabel = "" Then
+					If Formula = "" Then
 						Exit Sub
 					End If
-					FormulaHelpers.BuildValidationMessage(3, DefaultLabel, _errorMessage)
+					FormulaHelpers.BuildValidationMessage(3, Formula, _errorMessage)
 					If _errorMessage <> "" Then
 						GoTo Failed
 					End If
 					ClearExtracts()
-					If InStr(DefaultLabel, StringTable2.GetText(520613)) > 0 Or InStr(DefaultLabel, StringTable2.GetText(520618)) > 0 Then
+					If InStr(Formula, StringTable2.GetText(520613)) > 0 Or InStr(Formula, StringTable2.GetText(520618)) > 0 Then
 						_errorMessage = ReportSettings.Messages(528)
 						GoTo Failed
 					End If
 					' These special forms are evaluated by their own routines and end the call, so
 					' none of the checks below apply to them.
-					If InStr(DefaultLabel, StringTable2.GetText(268987)) > 0 Then
+					If InStr(Formula, StringTable2.GetText(268987)) > 0 Then
 						ApplyReplacements()
 						If Len(_errorMessage) > 0 Then
 							GoTo Failed
 						End If
 						Exit Sub
 					End If
-					If InStr(DefaultLabel, StringTable2.GetText(269002)) > 0 Then
+					If InStr(Formula, StringTable2.GetText(269002)) > 0 Then
 						ParseSelection()
 						If Len(_errorMessage) > 0 Then
 							GoTo Failed
 						End If
 						Exit Sub
 					End If
-					FormulaHelpers.BuildValidationMessage(1, DefaultLabel, _errorMessage)
+					FormulaHelpers.BuildValidationMessage(1, Formula, _errorMessage)
 					If _errorMessage <> "" Then
 						GoTo Failed
 					End If
-					FormulaHelpers.BuildValidationMessage(2, DefaultLabel, _errorMessage)
+					FormulaHelpers.BuildValidationMessage(2, Formula, _errorMessage)
 					If _errorMessage <> "" Then
 						GoTo Failed
 					End If
@@ -127,38 +127,38 @@ Namespace Charting
 					' first three branches, a match whose notice was already shown still stops the
 					' ElseIf chain, so later notices are not checked.
 					If showNotices Then
-						If InStr(DefaultLabel, StringTable2.GetText(520623)) > 0 Then
+						If InStr(Formula, StringTable2.GetText(520623)) > 0 Then
 							If Not ReportSettings.NoticeShown1 Then
 								MessageBox.Show(StringTable2.GetText(520642), StringTable2.GetText(520906), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
 								ReportSettings.NoticeShown1 = True
 							End If
-						ElseIf InStr(DefaultLabel, StringTable2.GetText(520949)) > 0 Then
+						ElseIf InStr(Formula, StringTable2.GetText(520949)) > 0 Then
 							If Not ReportSettings.NoticeShown2 Then
 								MessageBox.Show(StringTable2.GetText(520970), StringTable2.GetText(520906), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
 								ReportSettings.NoticeShown2 = True
 							End If
-						ElseIf InStr(DefaultLabel, StringTable2.GetText(521236)) > 0 Then
+						ElseIf InStr(Formula, StringTable2.GetText(521236)) > 0 Then
 							If Not ReportSettings.NoticeShown3 Then
 								MessageBox.Show(StringTable2.GetText(521251), StringTable2.GetText(520906), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
 								ReportSettings.NoticeShown3 = True
 							End If
-						ElseIf InStr(DefaultLabel, StringTable2.GetText(521507)) > 0 AndAlso Not ReportSettings.NoticeShown4 Then
+						ElseIf InStr(Formula, StringTable2.GetText(521507)) > 0 AndAlso Not ReportSettings.NoticeShown4 Then
 							MessageBox.Show(StringTable2.GetText(521524), StringTable2.GetText(520906), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
 							ReportSettings.NoticeShown4 = True
 						End If
 					End If
 					If showExtraNotice Then
-						If InStr(DefaultLabel, StringTable2.GetText(521782)) > 0 AndAlso Not ReportSettings.NoticeShown5 Then
+						If InStr(Formula, StringTable2.GetText(521782)) > 0 AndAlso Not ReportSettings.NoticeShown5 Then
 							MessageBox.Show(StringTable2.GetText(521797), StringTable2.GetText(520906), MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
 							ReportSettings.NoticeShown5 = True
 						End If
 					End If
 					' This form always covers every row and ignores firstRow and lastRow.
-					If InStr(DefaultLabel, StringTable2.GetText(521961)) > 0 Then
-						ThrottleCount = 1
-						ThrottleWindow = ExportHelpers.GetLastDataRow()
-						FillLevel = ThrottleWindow
-						WeightIndex = ThrottleWindow
+					If InStr(Formula, StringTable2.GetText(521961)) > 0 Then
+						StartRow = 1
+						EndRow = ExportHelpers.GetLastDataRow()
+						RangeRowCount = EndRow
+						RowLimit = EndRow
 						ProcessAllRows()
 						If Len(_errorMessage) > 0 Then
 							GoTo Failed
@@ -172,27 +172,27 @@ Namespace Charting
 					End If
 					' Quiet mode stops after validation and normalisation, so no rows are written
 					' and the grid stays unsuspended.
-					If IsReady Then
+					If QuietMode Then
 						Exit Sub
 					End If
 					' Every later exit except the one below ends with ResumeLayout, either at the
 					' end or under Failed.
 					AppContext.ChartFormFactory.ActiveForm().FpSpread1.SuspendLayout()
-					GroupCount = 0
+					UsesRangeVariable = 0
 					For _searchIndex = 1 To ReportSettings.VariableCount
 						If ReportSettings.Variables(_searchIndex).Kind = 1 Or ReportSettings.Variables(_searchIndex).Kind = 3 Then
 							OwnerName = StringTable2.GetText(521985) & ReportSettings.Variables(_searchIndex).Name
-							If InStr(DefaultLabel, OwnerName) <> 0 Then
-								GroupCount = 1
+							If InStr(Formula, OwnerName) <> 0 Then
+								UsesRangeVariable = 1
 							End If
 						End If
 					Next
 					' Any reference to a Kind 1 or 3 variable switches to whole-range evaluation.
-					If GroupCount = 1 Then
-						ThrottleCount = 1
-						ThrottleWindow = ExportHelpers.GetLastDataRow()
-						FillLevel = ThrottleWindow
-						WeightIndex = ThrottleWindow
+					If UsesRangeVariable = 1 Then
+						StartRow = 1
+						EndRow = ExportHelpers.GetLastDataRow()
+						RangeRowCount = EndRow
+						RowLimit = EndRow
 						ParseVariableSpec()
 						If Len(_errorMessage) > 0 Then
 							GoTo Failed
@@ -205,102 +205,102 @@ Namespace Charting
 					End If
 					' Snapshot of the postfix tokens. It is copied back before each target, so
 					' every evaluation starts from the same token list.
-					ReDim savedNames(ReserveIndex)
-					For ReserveCount = 1 To ReserveIndex
-						savedNames(ReserveCount) = TagNames(ReserveCount)
+					ReDim savedNames(LastPostfixIndex)
+					For TokenIndex = 1 To LastPostfixIndex
+						savedNames(TokenIndex) = PostfixTokens(TokenIndex)
 					Next
-					If ExportedLimit > 0 Then
-						ReDim ExtraValues(ExportedLimit)
-						For _searchIndex = 1 To ExportedLimit
-							ExtraValues(_searchIndex).VarNo = SortedOffsets(_searchIndex)
-							ExtraValues(_searchIndex).InternalType = BRAVATRO.Enums._InternalType.TextOrNumeric
+					If UsedVarCount > 0 Then
+						ReDim RowVars(UsedVarCount)
+						For _searchIndex = 1 To UsedVarCount
+							RowVars(_searchIndex).VarNo = UsedVarNumbers(_searchIndex)
+							RowVars(_searchIndex).InternalType = BRAVATRO.Enums._InternalType.TextOrNumeric
 						Next
 					End If
 					' An empty row range is reported as an error instead of silently writing
 					' nothing.
-					If FillLevel = 0 Then
+					If RangeRowCount = 0 Then
 						_errorMessage = ReportSettings.Messages(524)
 						GoTo Failed
 					End If
-					For TableIndex = ThrottleCount To ThrottleWindow
-						If ExportedLimit > 0 Then
-							ExportHelpers.ApplyRowValues(TableIndex, ExportedLimit, ExtraValues, TaggedObjects, TableCount)
-							If TableCount > 0 Then
-								For AlignmentPadding = 1 To ExportedLimit
-									If ExtraValues(AlignmentPadding).IsMissing Then
+					For TableIndex = StartRow To EndRow
+						If UsedVarCount > 0 Then
+							ExportHelpers.ApplyRowValues(TableIndex, UsedVarCount, RowVars, RowValues, MissingCount)
+							If MissingCount > 0 Then
+								For AlignmentPadding = 1 To UsedVarCount
+									If RowVars(AlignmentPadding).IsMissing Then
 										' -1.7E+308 is the missing-value marker used throughout
 										' this loop.
-										TaggedObjects(ExtraValues(AlignmentPadding).VarNo) = -1.7E+308
+										RowValues(RowVars(AlignmentPadding).VarNo) = -1.7E+308
 									End If
 								Next
 							End If
 						End If
 						AlignmentPadding = 1
 						' This runs once per target variable. The lookup below is rebuilt from
-						' TaggedObjects each time, so a later target in the same row sees the
+						' RowValues each time, so a later target in the same row sees the
 						' values just computed for earlier ones.
 						Do While AlignmentPadding <= TargetCount
-							StreamFlags = 0
-							For ReserveCount = 1 To StreamLength
+							LookupCount = 0
+							For TokenIndex = 1 To ColumnRefCount
 								' HeaderSize 0 means one column at HeaderOffset. Otherwise the
 								' range HeaderOffset to HeaderSize is flattened, so 3 to 5 adds
 								' three values.
-								If SectionRecords(ReserveCount).HeaderSize = 0 Then
-									StreamFlags = StreamFlags + 1
-									If TableIndex <= ThrottleWindow Then
-										LookupTable(StreamFlags) = TaggedObjects(SectionRecords(ReserveCount).HeaderOffset)
+								If SectionRecords(TokenIndex).HeaderSize = 0 Then
+									LookupCount = LookupCount + 1
+									If TableIndex <= EndRow Then
+										LookupTable(LookupCount) = RowValues(SectionRecords(TokenIndex).HeaderOffset)
 									Else
-										LookupTable(StreamFlags) = -1.7E+308
+										LookupTable(LookupCount) = -1.7E+308
 									End If
 								Else
-									For _searchIndex = SectionRecords(ReserveCount).HeaderOffset To SectionRecords(ReserveCount).HeaderSize
-										StreamFlags = StreamFlags + 1
-										If TableIndex <= ThrottleWindow Then
-											LookupTable(StreamFlags) = TaggedObjects(_searchIndex)
+									For _searchIndex = SectionRecords(TokenIndex).HeaderOffset To SectionRecords(TokenIndex).HeaderSize
+										LookupCount = LookupCount + 1
+										If TableIndex <= EndRow Then
+											LookupTable(LookupCount) = RowValues(_searchIndex)
 										Else
-											LookupTable(StreamFlags) = -1.7E+308
+											LookupTable(LookupCount) = -1.7E+308
 										End If
 									Next
 								End If
 							Next
-							For ReserveCount = 1 To ReserveIndex
-								TagNames(ReserveCount) = savedNames(ReserveCount)
+							For TokenIndex = 1 To LastPostfixIndex
+								PostfixTokens(TokenIndex) = savedNames(TokenIndex)
 							Next
-							StreamPosition = 1
-							ByteCount = 0
-							ReserveCount = 1
+							NextValueSlot = 1
+							LookupIndex = 0
+							TokenIndex = 1
 							' Postfix evaluation. Variable tokens take LookupTable entries
-							' strictly in order through ByteCount, so the token order must match
+							' strictly in order through LookupIndex, so the token order must match
 							' the order in which the table was filled.
-							Do While ReserveCount <= ReserveIndex
-								MimeType = TagNames(ReserveCount)
-								EncodingName = FormulaHelpers.ClassifyOperator(MimeType)
-								Select Case EncodingName
+							Do While TokenIndex <= LastPostfixIndex
+								CurrentToken = PostfixTokens(TokenIndex)
+								TokenKind = FormulaHelpers.ClassifyOperator(CurrentToken)
+								Select Case TokenKind
 									Case StringTable2.GetText(513502)
-										ItemQueue(StreamPosition) = MathHelper.ParseIntegerPart(MimeType)
-										StreamPosition = StreamPosition + 1
+										ValueStack(NextValueSlot) = MathHelper.ParseIntegerPart(CurrentToken)
+										NextValueSlot = NextValueSlot + 1
 									Case StringTable2.GetText(413396)
 										' Characters 2 to 4 of the token give the KeyNames index.
-										ItemQueue(StreamPosition) = KeyNames(CInt(MathHelper.ParseIntegerPart(Mid(MimeType, 2, 3))))
-										StreamPosition = StreamPosition + 1
+										ValueStack(NextValueSlot) = KeyNames(CInt(MathHelper.ParseIntegerPart(Mid(CurrentToken, 2, 3))))
+										NextValueSlot = NextValueSlot + 1
 									Case StringTable2.GetText(413405)
-										ContentType = MimeType
-										ChecksumSeed = 0
-										Checksum = InStr(ContentType, StringTable2.GetText(318739))
-										If Checksum > 0 Then
-											FormulaHelpers.ParseIntervalBounds(ContentType, SocketTimeout, Checksum, ChecksumSeed, HeaderOffset, HeaderSize, StatusFlags, StatusCode, _errorMessage)
+										RangeText = CurrentToken
+										RangeSpan = 0
+										MarkerPos = InStr(RangeText, StringTable2.GetText(318739))
+										If MarkerPos > 0 Then
+											FormulaHelpers.ParseIntervalBounds(RangeText, ColumnLimit, MarkerPos, RangeSpan, RangeFirst, RangeLast, RangeCommaPos, RangeEndPos, _errorMessage)
 											If _errorMessage > "" Then
 												GoTo Failed
 											End If
-											For _searchIndex = HeaderOffset To HeaderSize
-												ByteCount = ByteCount + 1
-												ItemQueue(StreamPosition) = LookupTable(ByteCount)
-												StreamPosition = StreamPosition + 1
+											For _searchIndex = RangeFirst To RangeLast
+												LookupIndex = LookupIndex + 1
+												ValueStack(NextValueSlot) = LookupTable(LookupIndex)
+												NextValueSlot = NextValueSlot + 1
 											Next
 										Else
-											ByteCount = ByteCount + 1
-											ItemQueue(StreamPosition) = LookupTable(ByteCount)
-											StreamPosition = StreamPosition + 1
+											LookupIndex = LookupIndex + 1
+											ValueStack(NextValueSlot) = LookupTable(LookupIndex)
+											NextValueSlot = NextValueSlot + 1
 										End If
 									Case StringTable2.GetText(498253)
 										EvaluateFunction()
@@ -308,17 +308,17 @@ Namespace Charting
 											GoTo Failed
 										End If
 								End Select
-								ReserveCount = ReserveCount + 1
+								TokenIndex = TokenIndex + 1
 							Loop
 							' The last value pushed is the result of the whole expression.
-							TaggedObjects(SecondaryValues(AlignmentPadding).VarNo) = ItemQueue(StreamPosition - 1)
+							RowValues(TargetVars(AlignmentPadding).VarNo) = ValueStack(NextValueSlot - 1)
 							AlignmentPadding = AlignmentPadding + 1
 						Loop
 						' The row is stored only after every target has been computed.
-						ExportHelpers.WriteRowValues((TableIndex), TargetCount, SecondaryValues, TaggedObjects)
+						ExportHelpers.WriteRowValues((TableIndex), TargetCount, TargetVars, RowValues)
 						' Progress is reported every 1000 rows.
 						If TableIndex Mod 1000 = 0 Then
-							ExportHelpers.ShowStatus(StringTable2.GetText(521988) & SecondaryValues(1).VarNo & StringTable2.GetText(280973) & TableIndex, False, True)
+							ExportHelpers.ShowStatus(StringTable2.GetText(521988) & TargetVars(1).VarNo & StringTable2.GetText(280973) & TableIndex, False, True)
 						End If
 					Next
 				End If
@@ -336,7 +336,7 @@ Failed:
 			Cursor.Current = Cursors.Default
 			If showErrors Then
 				' The column label is cut to 20 characters before formatting.
-				message = StringTable2.GetText(266178) & FormatHelpers.FormatLabel(AppHelpers.Truncate(ReportSettings.ColumnLabels(ScanOffset), 20), False) & StringTable2.GetText(522251) & ScanOffset & StringTable2.GetText(522270)
+				message = StringTable2.GetText(266178) & FormatHelpers.FormatLabel(AppHelpers.Truncate(ReportSettings.ColumnLabels(FormulaColumn), 20), False) & StringTable2.GetText(522251) & FormulaColumn & StringTable2.GetText(522270)
 				message &= StringTable2.GetText(522291)
 				message &= StringTable2.GetText(269700)
 				message = message & StringTable2.GetText(522370) & expression & StringTable2.GetText(278581)

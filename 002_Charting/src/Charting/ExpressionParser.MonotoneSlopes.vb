@@ -9,11 +9,11 @@ Partial Friend NotInheritable Class ExpressionParser
 
     Private Sub Prepare()
 
-        ' TaskQueue and DeferredList are indexed 1 to MaxWidth, so both need at least MaxWidth + 1
+        ' SourceValues and WorkValues are indexed 1 to PointCount, so both need at least PointCount + 1
         ' entries; index 0 is unused.
-        MaxWidth = FillLevel
+        PointCount = RangeRowCount
 
-        If MaxWidth < 5 Then
+        If PointCount < 5 Then
 
             'Error: too few points'
             _errorMessage = ReportSettings.Messages(501)
@@ -21,31 +21,31 @@ Partial Friend NotInheritable Class ExpressionParser
 
         End If
 
-        ObjectItems = New Object(MaxWidth) {}
+        ObjectItems = New Object(PointCount) {}
 
-        ResourceVersion = 0
-        For TableIndex = 1 To MaxWidth
+        LeadingMissingCount = 0
+        For TableIndex = 1 To PointCount
 
-            If TaskQueue(TableIndex) <> -1.7E+308 Then
+            If SourceValues(TableIndex) <> -1.7E+308 Then
 
                 'Store nonmissing x value.'
-                _currentValue = TaskQueue(TableIndex)
-                ' Setting the loop variable past MaxWidth ends the scan at the first regular
-                ' value, so ResourceVersion is the count of leading missing points.
-                TableIndex = MaxWidth + 1
+                _currentValue = SourceValues(TableIndex)
+                ' Setting the loop variable past PointCount ends the scan at the first regular
+                ' value, so LeadingMissingCount is the count of leading missing points.
+                TableIndex = PointCount + 1
 
             Else
 
                 'Special.'
-                ResourceVersion = TableIndex
+                LeadingMissingCount = TableIndex
 
             End If
 
         Next TableIndex
 
-        ' At least five regular points must follow the leading gap; for example, MaxWidth = 8
+        ' At least five regular points must follow the leading gap; for example, PointCount = 8
         ' allows at most 3 leading missing points.
-        If ResourceVersion > MaxWidth - 5 Then
+        If LeadingMissingCount > PointCount - 5 Then
 
             'Error: not enough data'
             _errorMessage = ReportSettings.Messages(502)
@@ -54,61 +54,61 @@ Partial Friend NotInheritable Class ExpressionParser
         End If
 
         'If any special x values'
-        If ResourceVersion > 0 Then
+        If LeadingMissingCount > 0 Then
 
-            For TableIndex = 1 To ResourceVersion
+            For TableIndex = 1 To LeadingMissingCount
 
                 ' Leading missing points repeat the first regular value.
-                TaskQueue(TableIndex) = _currentValue
+                SourceValues(TableIndex) = _currentValue
 
             Next TableIndex
 
         End If
 
-        MinWidth = ResourceVersion + 1
-        LastPageNumber = MaxWidth
-        Do While TaskQueue(LastPageNumber) = -1.7E+308 And LastPageNumber > 0
+        FirstRegular = LeadingMissingCount + 1
+        LastRegular = PointCount
+        Do While SourceValues(LastRegular) = -1.7E+308 And LastRegular > 0
 
-            LastPageNumber -= 1
+            LastRegular -= 1
 
         Loop
 
-        If LastPageNumber = 0 Then
+        If LastRegular = 0 Then
 
             'Error: not enough data'
             _errorMessage = ReportSettings.Messages(503)
             Exit Sub
 
         End If
-        If LastPageNumber <> MaxWidth Then
+        If LastRegular <> PointCount Then
 
             ' Trailing missing points repeat the last regular value.
-            For TableIndex = MaxWidth To LastPageNumber + 1 Step -1
+            For TableIndex = PointCount To LastRegular + 1 Step -1
 
-                TaskQueue(TableIndex) = TaskQueue(LastPageNumber)
+                SourceValues(TableIndex) = SourceValues(LastRegular)
 
             Next TableIndex
 
         End If
 
         'special x value, find corners. Then put points in middle.'
-        For TableIndex = MinWidth To LastPageNumber
+        For TableIndex = FirstRegular To LastRegular
 
             ' Each filled point becomes the left end for the next one, so a gap moves halfway each
             ' step; for example, 10, missing, missing, 20 becomes 15 and then 17.5.
-            If TaskQueue(TableIndex) = -1.7E+308 Then
+            If SourceValues(TableIndex) = -1.7E+308 Then
 
                 'special x found. '
-                FirstPageNumber = TableIndex + 1
+                NextRegular = TableIndex + 1
 
                 'find next regular value.'
-                Do While TaskQueue(FirstPageNumber) = -1.7E+308 And FirstPageNumber < MaxWidth
+                Do While SourceValues(NextRegular) = -1.7E+308 And NextRegular < PointCount
 
-                    FirstPageNumber += 1
+                    NextRegular += 1
 
                 Loop
 
-                If FirstPageNumber = MaxWidth Then
+                If NextRegular = PointCount Then
 
                     _errorMessage = ReportSettings.Messages(503)
                     Exit Sub
@@ -116,15 +116,15 @@ Partial Friend NotInheritable Class ExpressionParser
                 End If
 
                 'average the two end points.'
-                TaskQueue(TableIndex) = (TaskQueue(TableIndex - 1) + TaskQueue(FirstPageNumber)) / 2
+                SourceValues(TableIndex) = (SourceValues(TableIndex - 1) + SourceValues(NextRegular)) / 2
 
             End If
 
         Next TableIndex
 
-        For _searchIndex = 1 To MaxWidth
+        For _searchIndex = 1 To PointCount
 
-            ObjectItems(_searchIndex) = TaskQueue(_searchIndex)
+            ObjectItems(_searchIndex) = SourceValues(_searchIndex)
 
         Next _searchIndex
 
@@ -156,15 +156,15 @@ Partial Friend NotInheritable Class ExpressionParser
 
         ' The values are copied first so that the weighted average reads unsmoothed neighbours;
         ' for example, 2, 4, 10 gives 5, and the two end points stay unchanged.
-        For _searchIndex = 1 To MaxWidth
+        For _searchIndex = 1 To PointCount
 
-            ObjectItems(_searchIndex) = DeferredList(_searchIndex)
+            ObjectItems(_searchIndex) = WorkValues(_searchIndex)
 
         Next _searchIndex
 
-        For _searchIndex = 2 To MaxWidth - 1
+        For _searchIndex = 2 To PointCount - 1
 
-            DeferredList(_searchIndex) = 0.25R * ObjectItems(_searchIndex - 1) + 0.5R * ObjectItems(_searchIndex) + 0.25R * ObjectItems(_searchIndex + 1)
+            WorkValues(_searchIndex) = 0.25R * ObjectItems(_searchIndex - 1) + 0.5R * ObjectItems(_searchIndex) + 0.25R * ObjectItems(_searchIndex + 1)
 
         Next _searchIndex
 
@@ -178,37 +178,38 @@ Partial Friend NotInheritable Class ExpressionParser
 #Region " Private "
 
     ''' <summary>
-    ''' Sets Tolerance to the median of Ratio, Weight and Opacity; for example, 1, 5 and 3 give 3.
+    ''' Sets MedianResult to the median of MedianInput1, MedianInput2 and MedianInput3; for
+    ''' example, 1, 5 and 3 give 3.
     ''' </summary>
-    Private Sub ClampSlope()
+    Private Sub TakeMedianOfThree()
 
-        If Ratio <= Weight Then
+        If MedianInput1 <= MedianInput2 Then
 
-            If Weight <= Opacity Then
+            If MedianInput2 <= MedianInput3 Then
 
-                Tolerance = Weight
+                MedianResult = MedianInput2
 
-            ElseIf Ratio >= Opacity Then
+            ElseIf MedianInput1 >= MedianInput3 Then
 
-                Tolerance = Ratio
+                MedianResult = MedianInput1
 
             Else
 
-                Tolerance = Opacity
+                MedianResult = MedianInput3
 
             End If
 
-        ElseIf Weight >= Opacity Then
+        ElseIf MedianInput2 >= MedianInput3 Then
 
-            Tolerance = Weight
+            MedianResult = MedianInput2
 
-        ElseIf Ratio <= Opacity Then
+        ElseIf MedianInput1 <= MedianInput3 Then
 
-            Tolerance = Ratio
+            MedianResult = MedianInput1
 
         Else
 
-            Tolerance = Opacity
+            MedianResult = MedianInput3
 
         End If
 
@@ -217,46 +218,46 @@ Partial Friend NotInheritable Class ExpressionParser
 
     Private Sub ComputeSlopes()
 
-        Ratio = ObjectItems(1)
-        Weight = ObjectItems(2)
+        MedianInput1 = ObjectItems(1)
+        MedianInput2 = ObjectItems(2)
         ' The end value is the median of y1, y2 and the extrapolated 3*y2 - 2*y3; for example, y2
         ' = 4 and y3 = 6 give 0.
-        Opacity = 3 * ObjectItems(2) - 2 * ObjectItems(3)
+        MedianInput3 = 3 * ObjectItems(2) - 2 * ObjectItems(3)
 
-        ClampSlope()
+        TakeMedianOfThree()
 
-        DeferredList(1) = Tolerance
+        WorkValues(1) = MedianResult
 
         ' Interior points take the median of themselves and their two neighbours, read from
         ' ObjectItems, so earlier results in this pass do not affect later points.
-        For _searchIndex = 2 To MaxWidth - 1
+        For _searchIndex = 2 To PointCount - 1
 
-            Ratio = ObjectItems(_searchIndex - 1)
-            Weight = ObjectItems(_searchIndex)
-            Opacity = ObjectItems(_searchIndex + 1)
+            MedianInput1 = ObjectItems(_searchIndex - 1)
+            MedianInput2 = ObjectItems(_searchIndex)
+            MedianInput3 = ObjectItems(_searchIndex + 1)
 
-            ClampSlope()
+            TakeMedianOfThree()
 
-            DeferredList(_searchIndex) = Tolerance
+            WorkValues(_searchIndex) = MedianResult
 
         Next _searchIndex
 
-        Ratio = ObjectItems(MaxWidth)
-        Weight = ObjectItems(MaxWidth - 1)
-        Opacity = 3 * ObjectItems(MaxWidth - 1) - 2 * ObjectItems(MaxWidth - 2)
+        MedianInput1 = ObjectItems(PointCount)
+        MedianInput2 = ObjectItems(PointCount - 1)
+        MedianInput3 = 3 * ObjectItems(PointCount - 1) - 2 * ObjectItems(PointCount - 2)
 
-        ClampSlope()
+        TakeMedianOfThree()
 
-        DeferredList(MaxWidth) = Tolerance
+        WorkValues(PointCount) = MedianResult
 
         'Initialize for the convergence test.'
         Density = 0.0R
 
         'compute the difference between slopes.'
-        For _searchIndex = 1 To MaxWidth
+        For _searchIndex = 1 To PointCount
 
             'assign the error accumulator.'
-            Density += NewLateBinding.LateGet(Nothing, GetType(Math), StringTable2.GetText(166521), New Object() {ObjectItems(_searchIndex) - DeferredList(_searchIndex)}, Nothing, Nothing, Nothing)
+            Density += NewLateBinding.LateGet(Nothing, GetType(Math), StringTable2.GetText(166521), New Object() {ObjectItems(_searchIndex) - WorkValues(_searchIndex)}, Nothing, Nothing, Nothing)
 
         Next _searchIndex
 
@@ -264,14 +265,14 @@ Partial Friend NotInheritable Class ExpressionParser
 
 
     ''' <summary>
-    ''' One more pass of running medians: the last pass's result (DeferredList) becomes the input
+    ''' One more pass of running medians: the last pass's result (WorkValues) becomes the input
     ''' (ObjectItems) and ComputeSlopes smooths it again, leaving in Density how much it changed.
     ''' </summary>
     Private Sub RefineSlopes()
 
-        For _searchIndex = 1 To MaxWidth
+        For _searchIndex = 1 To PointCount
 
-            ObjectItems(_searchIndex) = DeferredList(_searchIndex)
+            ObjectItems(_searchIndex) = WorkValues(_searchIndex)
 
         Next _searchIndex
 
@@ -291,18 +292,18 @@ Partial Friend NotInheritable Class ExpressionParser
         Else
 
             ' Reading ObjectItems(5) here relies on the five-point minimum checked in Prepare.
-            DeferredList(2) = ObjectItems(1)
-            Ratio = ObjectItems(3)
-            Weight = ObjectItems(4)
-            Opacity = 3 * ObjectItems(4) - 2 * ObjectItems(5)
+            WorkValues(2) = ObjectItems(1)
+            MedianInput1 = ObjectItems(3)
+            MedianInput2 = ObjectItems(4)
+            MedianInput3 = 3 * ObjectItems(4) - 2 * ObjectItems(5)
 
-            ClampSlope()
+            TakeMedianOfThree()
 
-            DeferredList(3) = Tolerance
+            WorkValues(3) = MedianResult
 
         End If
 
-        For _searchIndex = 3 To MaxWidth - 2
+        For _searchIndex = 3 To PointCount - 2
 
             If ObjectItems(_searchIndex) <> ObjectItems(_searchIndex + 1) Then
 
@@ -316,41 +317,41 @@ Partial Friend NotInheritable Class ExpressionParser
 
             ' Each half of the pair is recomputed with the end rule, extrapolated from its own
             ' side.
-            Ratio = ObjectItems(_searchIndex)
-            Weight = ObjectItems(_searchIndex - 1)
-            Opacity = 3 * ObjectItems(_searchIndex - 1) - 2 * ObjectItems(_searchIndex - 2)
+            MedianInput1 = ObjectItems(_searchIndex)
+            MedianInput2 = ObjectItems(_searchIndex - 1)
+            MedianInput3 = 3 * ObjectItems(_searchIndex - 1) - 2 * ObjectItems(_searchIndex - 2)
 
-            ClampSlope()
+            TakeMedianOfThree()
 
-            DeferredList(_searchIndex) = Tolerance
-            Ratio = ObjectItems(_searchIndex + 1)
-            Weight = ObjectItems(_searchIndex + 2)
-            Opacity = 3 * ObjectItems(_searchIndex + 2) - 2 * ObjectItems(_searchIndex + 3)
+            WorkValues(_searchIndex) = MedianResult
+            MedianInput1 = ObjectItems(_searchIndex + 1)
+            MedianInput2 = ObjectItems(_searchIndex + 2)
+            MedianInput3 = 3 * ObjectItems(_searchIndex + 2) - 2 * ObjectItems(_searchIndex + 3)
 
-            ClampSlope()
+            TakeMedianOfThree()
 
-            DeferredList(_searchIndex + 1) = Tolerance
+            WorkValues(_searchIndex + 1) = MedianResult
 
         Next _searchIndex
 
-        If ObjectItems(MaxWidth - 1) <> ObjectItems(MaxWidth - 2) Then
+        If ObjectItems(PointCount - 1) <> ObjectItems(PointCount - 2) Then
 
             Exit Sub
 
-        ElseIf (ObjectItems(MaxWidth) <= ObjectItems(MaxWidth - 1) And ObjectItems(MaxWidth - 2) <= ObjectItems(MaxWidth - 3)) OrElse (ObjectItems(MaxWidth) >= ObjectItems(MaxWidth - 1) And ObjectItems(MaxWidth - 2) >= ObjectItems(MaxWidth - 3)) Then
+        ElseIf (ObjectItems(PointCount) <= ObjectItems(PointCount - 1) And ObjectItems(PointCount - 2) <= ObjectItems(PointCount - 3)) OrElse (ObjectItems(PointCount) >= ObjectItems(PointCount - 1) And ObjectItems(PointCount - 2) >= ObjectItems(PointCount - 3)) Then
 
             Exit Sub
 
         End If
 
-        DeferredList(MaxWidth - 1) = ObjectItems(MaxWidth)
-        Ratio = ObjectItems(MaxWidth - 2)
-        Weight = ObjectItems(MaxWidth - 3)
-        Opacity = 3 * ObjectItems(MaxWidth - 3) - 2 * ObjectItems(MaxWidth - 4)
+        WorkValues(PointCount - 1) = ObjectItems(PointCount)
+        MedianInput1 = ObjectItems(PointCount - 2)
+        MedianInput2 = ObjectItems(PointCount - 3)
+        MedianInput3 = 3 * ObjectItems(PointCount - 3) - 2 * ObjectItems(PointCount - 4)
 
-        ClampSlope()
+        TakeMedianOfThree()
 
-        DeferredList(MaxWidth - 2) = Tolerance
+        WorkValues(PointCount - 2) = MedianResult
 
     End Sub
 

@@ -6,51 +6,51 @@ Namespace Charting
             ProfileName = ""
             Call ClearExtracts()
 
-            ' Drops the first seven characters and then the final one, so BackupPath must hold at
+            ' Drops the first seven characters and then the final one, so FormulaAsTyped must hold at
             ' least eight characters. A shorter value gives Right or Left a negative length, which
             ' raises an error.
-            BackupPath = Right(BackupPath, Len(BackupPath) - 7)
-            BackupPath = Trim(Left(BackupPath, Len(BackupPath) - 1))
-            BorderWidth = InStr(BackupPath, ValueModule.Separator)
+            FormulaAsTyped = Right(FormulaAsTyped, Len(FormulaAsTyped) - 7)
+            FormulaAsTyped = Trim(Left(FormulaAsTyped, Len(FormulaAsTyped) - 1))
+            SeparatorPos = InStr(FormulaAsTyped, ValueModule.Separator)
             ' A result of 0 means there is no separator, and 1 means nothing comes before it.
             ' Either way no source name exists.
-            If BorderWidth < 2 Then
+            If SeparatorPos < 2 Then
                 _errorMessage = ReportSettings.Messages(508)
                 Exit Sub
             Else
-                ConfigPath = Trim(UCase(Left(BackupPath, BorderWidth - 1)))
-                Call FormatHelpers.AssignStringCode(ConfigPath, StringTable2.GetText(50052))
-                ReDim ValueBuffer(1)
-                Call FormulaHelpers.ParseFormulaTokens(ConfigPath, SliceIndex, ValueBuffer, SocketTimeout, _errorMessage)
+                ListText = Trim(UCase(Left(FormulaAsTyped, SeparatorPos - 1)))
+                Call FormatHelpers.AssignStringCode(ListText, StringTable2.GetText(50052))
+                ReDim ListVars(1)
+                Call FormulaHelpers.ParseFormulaTokens(ListText, ListVarCount, ListVars, ColumnLimit, _errorMessage)
                 ' Exactly one source column must be named. A list of columns, or none, is
                 ' rejected.
-                If SliceIndex <> 1 Then
-                    _errorMessage = ReportSettings.Messages(509) + StringTable2.GetText(50052) + ConfigPath
+                If ListVarCount <> 1 Then
+                    _errorMessage = ReportSettings.Messages(509) + StringTable2.GetText(50052) + ListText
                     Exit Sub
                 End If
-                ValueBuffer(1).InternalType = BRAVATRO.Enums._InternalType.Text
+                ListVars(1).InternalType = BRAVATRO.Enums._InternalType.Text
                 'Last non blank character
-                CellPadding = Len(BackupPath)
+                ArgumentsLength = Len(FormulaAsTyped)
                 ' The separator is the last character, so no conditions follow it.
-                If CellPadding = BorderWidth Then
+                If ArgumentsLength = SeparatorPos Then
                     _errorMessage = ReportSettings.Messages(510)
                     Exit Sub
                 End If
 
                 'Remove function name: leaving only the parameters
-                BackupPath = Trim(Right(BackupPath, CellPadding - BorderWidth))
+                FormulaAsTyped = Trim(Right(FormulaAsTyped, ArgumentsLength - SeparatorPos))
                 ' Wraps the list only when both ends lack the delimiters. If just one end is
                 ' present, the list is left as it is and the count check below rejects it.
-                If Not Left(BackupPath, 1) = StringTable2.GetText(37187) And Not Right(BackupPath, 1) = StringTable2.GetText(36886) Then
-                    BackupPath = StringTable2.GetText(37187) + BackupPath + StringTable2.GetText(36886)
+                If Not Left(FormulaAsTyped, 1) = StringTable2.GetText(37187) And Not Right(FormulaAsTyped, 1) = StringTable2.GetText(36886) Then
+                    FormulaAsTyped = StringTable2.GetText(37187) + FormulaAsTyped + StringTable2.GetText(36886)
                 End If
-                BackupPath = Replace(BackupPath, ValueModule.DefaultCode, StringTable2.GetText(523327))
-                Call FormatHelpers.find_char_pos(BackupPath, StringTable2.GetText(180058), TableIndex)
-                Call FormatHelpers.find_char_pos(BackupPath, StringTable2.GetText(37187), CellSpacing)
-                Call FormatHelpers.find_char_pos(BackupPath, StringTable2.GetText(36886), ItemCount)
+                FormulaAsTyped = Replace(FormulaAsTyped, ValueModule.DefaultCode, StringTable2.GetText(523327))
+                Call FormatHelpers.find_char_pos(FormulaAsTyped, StringTable2.GetText(180058), TableIndex)
+                Call FormatHelpers.find_char_pos(FormulaAsTyped, StringTable2.GetText(37187), ConditionCount)
+                Call FormatHelpers.find_char_pos(FormulaAsTyped, StringTable2.GetText(36886), ItemCount)
                 ' The counts of the three markers must agree, and that shared count becomes the
                 ' number of conditions.
-                If CellSpacing <> ItemCount Then
+                If ConditionCount <> ItemCount Then
                     _errorMessage = ReportSettings.Messages(511)
                     Exit Sub
                 Else
@@ -58,41 +58,41 @@ Namespace Charting
                         _errorMessage = ReportSettings.Messages(512)
                         Exit Sub
                     Else
-                        If CellSpacing <= 0 Then
+                        If ConditionCount <= 0 Then
                             _errorMessage = ReportSettings.Messages(513)
                             Exit Sub
                         Else
-                            ReDim PrimaryRecords(CellSpacing)
-                            Call FormulaHelpers.InitConditions(CellSpacing, PrimaryRecords)
-                            RowCount = 0
-                            For ColumnCount = 1 To CellSpacing
-                                HeaderHeight = InStr(BackupPath, StringTable2.GetText(36886))
+                            ReDim Conditions(ConditionCount)
+                            Call FormulaHelpers.InitConditions(ConditionCount, Conditions)
+                            RowVarCount = 0
+                            For ConditionIndex = 1 To ConditionCount
+                                ConditionEnd = InStr(FormulaAsTyped, StringTable2.GetText(36886))
                                 ' Each condition runs up to the first closing text. At least two
                                 ' characters must come before that, so an empty condition is
                                 ' rejected.
-                                If HeaderHeight > 2 Then
-                                    FooterText = Left(BackupPath, HeaderHeight)
+                                If ConditionEnd > 2 Then
+                                    ConditionText = Left(FormulaAsTyped, ConditionEnd)
                                     Call ParseItem()
                                     If Len(_errorMessage) > 0 Then Exit Sub
-                                    If ColumnCount < CellSpacing Then BackupPath = Trim(Right(BackupPath, Len(BackupPath) - HeaderHeight))
+                                    If ConditionIndex < ConditionCount Then FormulaAsTyped = Trim(Right(FormulaAsTyped, Len(FormulaAsTyped) - ConditionEnd))
                                 Else
-                                    _errorMessage = ReportSettings.Messages(514) + StringTable2.GetText(50052) + BackupPath
+                                    _errorMessage = ReportSettings.Messages(514) + StringTable2.GetText(50052) + FormulaAsTyped
                                     Exit Sub
                                 End If
-                            Next ColumnCount
+                            Next ConditionIndex
                         End If
                     End If
                 End If
 
                 ' In this mode only the column numbers are recorded, and no row is read or
                 ' written.
-                If IsReady Then
+                If QuietMode Then
 
-                    ExportedLimit = SliceIndex
+                    UsedVarCount = ListVarCount
 
-                    ReDim SortedOffsets(ExportedLimit)
-                    For _searchIndex = 1 To ExportedLimit
-                        SortedOffsets(_searchIndex) = ValueBuffer(_searchIndex).VarNo
+                    ReDim UsedVarNumbers(UsedVarCount)
+                    For _searchIndex = 1 To UsedVarCount
+                        UsedVarNumbers(_searchIndex) = ListVars(_searchIndex).VarNo
                     Next _searchIndex
 
                 Else
@@ -101,174 +101,174 @@ Namespace Charting
 
                     ' The source column is appended after the parsed entries. This lets it take
                     ' part in the minimum below and get loaded for every row.
-                    RowCount += 1
-                    ReDim Preserve ExtraValues(RowCount)
-                    ExtraValues(RowCount) = ValueBuffer(1)
-                    WarningCount = FillLevel
+                    RowVarCount += 1
+                    ReDim Preserve RowVars(RowVarCount)
+                    RowVars(RowVarCount) = ListVars(1)
+                    FilledRowCount = RangeRowCount
 
-                    ' Indexed by VarNo, so no column number used here may exceed SocketTimeout.
-                    ReDim OrderIndices(SocketTimeout)
+                    ' Indexed by VarNo, so no column number used here may exceed ColumnLimit.
+                    ReDim LastFilledRows(ColumnLimit)
 
-                    ' WarningCount becomes the smallest last-filled row across all listed columns.
+                    ' FilledRowCount becomes the smallest last-filled row across all listed columns.
                     ' Rows past it count as missing, so a shorter column never yields a stale
                     ' value.
-                    For _searchIndex = 1 To RowCount
-                        ErrorCode = ExtraValues(_searchIndex).VarNo
-                        OrderIndices(ErrorCode) = ExportHelpers.FindLastFilledRow(ErrorCode, WeightIndex)
+                    For _searchIndex = 1 To RowVarCount
+                        VarNumber = RowVars(_searchIndex).VarNo
+                        LastFilledRows(VarNumber) = ExportHelpers.FindLastFilledRow(VarNumber, RowLimit)
                         If _searchIndex = 1 Then
-                            WarningCount = OrderIndices(ErrorCode)
-                        ElseIf OrderIndices(ErrorCode) < WarningCount Then
-                            WarningCount = OrderIndices(ErrorCode)
+                            FilledRowCount = LastFilledRows(VarNumber)
+                        ElseIf LastFilledRows(VarNumber) < FilledRowCount Then
+                            FilledRowCount = LastFilledRows(VarNumber)
                         End If
                     Next _searchIndex
 
                     ReDim ObjectItems(TargetCount)
-                    ReDim DeferredList(SocketTimeout)
-                    PageHeight = SecondaryValues(1).VarNo
-                    For TableIndex = ThrottleCount To ThrottleWindow
-                        Call ExportHelpers.ApplyRowValues(TableIndex, RowCount, ExtraValues, TaggedObjects, TableCount)
+                    ReDim WorkValues(ColumnLimit)
+                    TargetColumnNo = TargetVars(1).VarNo
+                    For TableIndex = StartRow To EndRow
+                        Call ExportHelpers.ApplyRowValues(TableIndex, RowVarCount, RowVars, RowValues, MissingCount)
 
                         ' Slot 0 holds the row index, so a NewValue of 0 in the column-reference
                         ' case copies the row number.
-                        DeferredList(0) = TableIndex
-                        For PageWidth = 1 To RowCount
-                            DeferredList(ExtraValues(PageWidth).VarNo) = TaggedObjects(ExtraValues(PageWidth).VarNo)
+                        WorkValues(0) = TableIndex
+                        For ExtraIndex = 1 To RowVarCount
+                            WorkValues(RowVars(ExtraIndex).VarNo) = RowValues(RowVars(ExtraIndex).VarNo)
                             ' -1.7E+308 is the missing-value marker used by every later
                             ' comparison.
-                            If TableIndex > WarningCount Or ExtraValues(PageWidth).IsMissing Then DeferredList(ExtraValues(PageWidth).VarNo) = -1.7E+308
-                        Next PageWidth
-                        BottomMargin = ValueBuffer(1).VarNo
-                        DefaultValue = DeferredList(BottomMargin)
-                        ' CInt of a Boolean gives -1 or 0. The test "If Not RightMargin" relies on
+                            If TableIndex > FilledRowCount Or RowVars(ExtraIndex).IsMissing Then WorkValues(RowVars(ExtraIndex).VarNo) = -1.7E+308
+                        Next ExtraIndex
+                        SourceColumnNo = ListVars(1).VarNo
+                        SourceValue = WorkValues(SourceColumnNo)
+                        ' CInt of a Boolean gives -1 or 0. The test "If Not IsNumericValue" relies on
                         ' exactly those two values.
-                        RightMargin = CInt(IsNumeric(DefaultValue))
-                        ' TopMargin is -1 when a value is present. For example, a present number
+                        IsNumericValue = CInt(IsNumeric(SourceValue))
+                        ' HasValue is -1 when a value is present. For example, a present number
                         ' gives -1 And -1 = -1, while a missing number gives -1 And 0 = 0. So
-                        ' "(RightMargin And TopMargin) = 0" means the value is not a usable
+                        ' "(IsNumericValue And HasValue) = 0" means the value is not a usable
                         ' number.
-                        If Not RightMargin Then
-                            If DefaultValue = "" Then
-                                TopMargin = 0
+                        If Not IsNumericValue Then
+                            If SourceValue = "" Then
+                                HasValue = 0
                             Else
-                                TopMargin = -1
+                                HasValue = -1
                             End If
                         Else
-                            If DefaultValue = -1.7E+308 Then
-                                TopMargin = 0
+                            If SourceValue = -1.7E+308 Then
+                                HasValue = 0
                             Else
-                                TopMargin = -1
+                                HasValue = -1
                             End If
                         End If
                         ' This is the fallback for a present value. A case-2 condition replaces it
                         ' and keeps scanning, so it only applies when no later condition matches.
-                        PendingRequest = DeferredList(BottomMargin)
-                        For TimeoutSeconds = 1 To CellSpacing
-                            LeftMargin = 0
-                            OffsetY = 0
+                        FallbackValue = WorkValues(SourceColumnNo)
+                        For LoopIndex = 1 To ConditionCount
+                            LowerMatched = 0
+                            UpperMatched = 0
                             ' A single-criterion condition tests equality, missing, or one bound.
                             ' Other conditions test a range with both ends inclusive.
-                            If PrimaryRecords(TimeoutSeconds).SelCri = 1 Then
+                            If Conditions(LoopIndex).SelCri = 1 Then
 
-                                Select Case PrimaryRecords(TimeoutSeconds).CriArray(1)
+                                Select Case Conditions(LoopIndex).CriArray(1)
                                     Case 0
                                         ' Continue For skips this condition and leaves the match
                                         ' flags at 0.
-                                        If (RightMargin And TopMargin) = 0 Then Continue For
-                                        If PrimaryRecords(TimeoutSeconds).ValArray(1) = MathHelper.ReadDouble(DefaultValue) Then LeftMargin = 1 : OffsetY = 1
+                                        If (IsNumericValue And HasValue) = 0 Then Continue For
+                                        If Conditions(LoopIndex).ValArray(1) = MathHelper.ReadDouble(SourceValue) Then LowerMatched = 1 : UpperMatched = 1
                                     Case 1
-                                        If TopMargin = 0 Then Continue For
-                                        If PrimaryRecords(TimeoutSeconds).ValArray(1) = DefaultValue Then LeftMargin = 1 : OffsetY = 1
+                                        If HasValue = 0 Then Continue For
+                                        If Conditions(LoopIndex).ValArray(1) = SourceValue Then LowerMatched = 1 : UpperMatched = 1
                                     Case 2
-                                        Select Case PrimaryRecords(TimeoutSeconds).VarType
+                                        Select Case Conditions(LoopIndex).VarType
                                             Case 0
-                                                PendingRequest = PrimaryRecords(TimeoutSeconds).NewValue
+                                                FallbackValue = Conditions(LoopIndex).NewValue
                                             Case 1
-                                                PendingRequest = PrimaryRecords(TimeoutSeconds).NewValue
+                                                FallbackValue = Conditions(LoopIndex).NewValue
                                             Case 2
-                                                PendingRequest = DeferredList(CInt(PrimaryRecords(TimeoutSeconds).NewValue))
+                                                FallbackValue = WorkValues(CInt(Conditions(LoopIndex).NewValue))
                                             Case Else
-                                                PendingRequest = -1.7E+308
+                                                FallbackValue = -1.7E+308
                                         End Select
                                     Case 3 'missing value
-                                        If RightMargin <> 0 Then
-                                            If Not DefaultValue = -1.7E+308 Then Continue For
-                                            LeftMargin = 1 : OffsetY = 1
+                                        If IsNumericValue <> 0 Then
+                                            If Not SourceValue = -1.7E+308 Then Continue For
+                                            LowerMatched = 1 : UpperMatched = 1
                                         Else
-                                            If DefaultValue = "" Then LeftMargin = 1 : OffsetY = 1
+                                            If SourceValue = "" Then LowerMatched = 1 : UpperMatched = 1
                                         End If
                                     Case 4 '<=
-                                        If (RightMargin And TopMargin) = 0 Then Continue For
-                                        If DefaultValue <= PrimaryRecords(TimeoutSeconds).ValArray(1) Then LeftMargin = 1 : OffsetY = 1
+                                        If (IsNumericValue And HasValue) = 0 Then Continue For
+                                        If SourceValue <= Conditions(LoopIndex).ValArray(1) Then LowerMatched = 1 : UpperMatched = 1
                                     Case 5 '>=
-                                        If (RightMargin And TopMargin) = 0 Then Continue For
-                                        If MathHelper.ReadDouble(DefaultValue) >= PrimaryRecords(TimeoutSeconds).ValArray(1) Then LeftMargin = 1 : OffsetY = 1
+                                        If (IsNumericValue And HasValue) = 0 Then Continue For
+                                        If MathHelper.ReadDouble(SourceValue) >= Conditions(LoopIndex).ValArray(1) Then LowerMatched = 1 : UpperMatched = 1
                                     Case 6 '<=
-                                        If TopMargin = 0 Then Continue For
-                                        If MathHelper.ReadDouble(DefaultValue) <= PrimaryRecords(TimeoutSeconds).ValArray(1) Then LeftMargin = 1 : OffsetY = 1
+                                        If HasValue = 0 Then Continue For
+                                        If MathHelper.ReadDouble(SourceValue) <= Conditions(LoopIndex).ValArray(1) Then LowerMatched = 1 : UpperMatched = 1
                                     Case 7 '>=
-                                        If TopMargin = 0 Then Continue For
-                                        If DefaultValue >= PrimaryRecords(TimeoutSeconds).ValArray(1) Then LeftMargin = 1 : OffsetY = 1
+                                        If HasValue = 0 Then Continue For
+                                        If SourceValue >= Conditions(LoopIndex).ValArray(1) Then LowerMatched = 1 : UpperMatched = 1
                                 End Select
                             Else
-                                Select Case PrimaryRecords(TimeoutSeconds).CriArray(1)
+                                Select Case Conditions(LoopIndex).CriArray(1)
                                     Case 0
-                                        If (RightMargin And TopMargin) <> 0 Then
-                                            If PrimaryRecords(TimeoutSeconds).ValArray(1) <= MathHelper.ReadDouble(DefaultValue) Then LeftMargin = 1
+                                        If (IsNumericValue And HasValue) <> 0 Then
+                                            If Conditions(LoopIndex).ValArray(1) <= MathHelper.ReadDouble(SourceValue) Then LowerMatched = 1
                                         End If
                                     Case 1
-                                        If TopMargin <> 0 Then
-                                            If PrimaryRecords(TimeoutSeconds).ValArray(1) <= DefaultValue Then LeftMargin = 1
+                                        If HasValue <> 0 Then
+                                            If Conditions(LoopIndex).ValArray(1) <= SourceValue Then LowerMatched = 1
                                         End If
                                     Case 3
-                                        If DefaultValue = "" Then LeftMargin = 1
+                                        If SourceValue = "" Then LowerMatched = 1
                                 End Select
 
-                                Select Case PrimaryRecords(TimeoutSeconds).CriArray(2)
+                                Select Case Conditions(LoopIndex).CriArray(2)
                                     Case 0
-                                        If (RightMargin And TopMargin) <> 0 Then
-                                            If PrimaryRecords(TimeoutSeconds).ValArray(2) >= MathHelper.ReadDouble(DefaultValue) Then OffsetY = 1
+                                        If (IsNumericValue And HasValue) <> 0 Then
+                                            If Conditions(LoopIndex).ValArray(2) >= MathHelper.ReadDouble(SourceValue) Then UpperMatched = 1
                                         End If
                                     Case 1
-                                        If TopMargin <> 0 Then
-                                            If PrimaryRecords(TimeoutSeconds).ValArray(2) >= DefaultValue Then OffsetY = 1
+                                        If HasValue <> 0 Then
+                                            If Conditions(LoopIndex).ValArray(2) >= SourceValue Then UpperMatched = 1
                                         End If
                                     Case 3
-                                        If DefaultValue = "" Then OffsetY = 1
+                                        If SourceValue = "" Then UpperMatched = 1
                                 End Select
                             End If
                             ' The first condition that matches wins. Later conditions are not
                             ' tested.
-                            If OffsetY = 1 And LeftMargin = 1 Then
-                                Select Case PrimaryRecords(TimeoutSeconds).VarType
+                            If UpperMatched = 1 And LowerMatched = 1 Then
+                                Select Case Conditions(LoopIndex).VarType
                                     Case 0
-                                        ActiveContext = PrimaryRecords(TimeoutSeconds).NewValue
+                                        ResultValue = Conditions(LoopIndex).NewValue
                                     Case 1
-                                        ActiveContext = PrimaryRecords(TimeoutSeconds).NewValue
+                                        ResultValue = Conditions(LoopIndex).NewValue
                                     Case 2
-                                        ActiveContext = DeferredList(CInt(PrimaryRecords(TimeoutSeconds).NewValue))
+                                        ResultValue = WorkValues(CInt(Conditions(LoopIndex).NewValue))
                                     Case Else
-                                        ActiveContext = -1.7E+308
+                                        ResultValue = -1.7E+308
                                 End Select
                                 Exit For
                             End If
-                        Next TimeoutSeconds
+                        Next LoopIndex
                         ' After a full scan without a match, a missing value stays as the original
                         ' marker, and a present value takes the fallback.
-                        If OffsetY = 0 Or LeftMargin = 0 Then
-                            If TopMargin <> 0 Then
-                                ActiveContext = PendingRequest
+                        If UpperMatched = 0 Or LowerMatched = 0 Then
+                            If HasValue <> 0 Then
+                                ResultValue = FallbackValue
                             Else
-                                ActiveContext = DefaultValue
+                                ResultValue = SourceValue
                             End If
                         End If
                         ' The result goes into the target column, which is the first entry of
-                        ' SecondaryValues.
-                        TaggedObjects(PageHeight) = ActiveContext
-                        Call ExportHelpers.WriteRowValues(TableIndex, 1, SecondaryValues, TaggedObjects)
+                        ' TargetVars.
+                        RowValues(TargetColumnNo) = ResultValue
+                        Call ExportHelpers.WriteRowValues(TableIndex, 1, TargetVars, RowValues)
                         ' Progress is reported every 1000 rows so that updates do not slow the
                         ' loop.
                         If TableIndex Mod 1000 = 0 Then
-                            Call ExportHelpers.ShowStatus(StringTable2.GetText(523332) & SecondaryValues(1).VarNo & StringTable2.GetText(299420) & TableIndex, False, True)
+                            Call ExportHelpers.ShowStatus(StringTable2.GetText(523332) & TargetVars(1).VarNo & StringTable2.GetText(299420) & TableIndex, False, True)
                         End If
                     Next TableIndex
 

@@ -24,40 +24,40 @@ Partial Friend NotInheritable Class ExpressionParser
         'Ucitamo u prenoseci:
         '1) broj readera:
 
-        ScanCount = 0
+        BlockCount = 0
 
-        ' ScanCount becomes the ceiling of WarningCount / ChunkCount, e.g. 10 values in 3 chunks
-        ' gives 4 rows. ChunkCount must be positive whenever WarningCount is above zero, or this
+        ' BlockCount becomes the ceiling of FilledRowCount / BlockLength, e.g. 10 values in 3 chunks
+        ' gives 4 rows. BlockLength must be positive whenever FilledRowCount is above zero, or this
         ' loop never ends.
-        While ScanCount * ChunkCount < WarningCount
-            ScanCount += 1
+        While BlockCount * BlockLength < FilledRowCount
+            BlockCount += 1
         End While
         ItemCount = 0
 
-        For TableIndex = 1 To ScanCount
+        For TableIndex = 1 To BlockCount
 
-            For ItemCount = 1 To ChunkCount
+            For ItemCount = 1 To BlockLength
 
                 ' Values are laid out column by column: with 4 rows, item 2 of row 1 is value 5.
-                ' Slots past WarningCount are filled with the missing marker.
-                PaddingRight = TableIndex + (ItemCount - 1) * ScanCount
+                ' Slots past FilledRowCount are filled with the missing marker.
+                SourcePosition = TableIndex + (ItemCount - 1) * BlockCount
 
-                If PaddingRight <= WarningCount Then
-                    TaggedObjects(SecondaryValues(1).VarNo) = ObjectItems(PaddingRight)
+                If SourcePosition <= FilledRowCount Then
+                    RowValues(TargetVars(1).VarNo) = ObjectItems(SourcePosition)
                 Else
-                    TaggedObjects(SecondaryValues(1).VarNo) = -1.7E+308    'missing
+                    RowValues(TargetVars(1).VarNo) = -1.7E+308    'missing
                 End If
 
                 'Row by row !
-                If ItemCount = ChunkSize Then
-                    ExportHelpers.WriteRowValues(TableIndex, 1, SecondaryValues, TaggedObjects)
+                If ItemCount = PickedPosition Then
+                    ExportHelpers.WriteRowValues(TableIndex, 1, TargetVars, RowValues)
                 End If
 
             Next ItemCount
 
             ' Progress is reported every 1000 rows to keep the interface responsive.
             If TableIndex Mod 1000 = 0 Then
-                ExportHelpers.ShowStatus("Reading data " & SecondaryValues(1).VarNo & " row " & TableIndex, False, True)
+                ExportHelpers.ShowStatus("Reading data " & TargetVars(1).VarNo & " row " & TableIndex, False, True)
             End If
 
         Next TableIndex
@@ -72,69 +72,69 @@ Partial Friend NotInheritable Class ExpressionParser
             If ReportSettings.Commands(_searchIndex).CommandType = 1 _
                 Or ReportSettings.Commands(_searchIndex).CommandType = 3 Then
 
-                PaddingTop = Len(ReportSettings.Commands(_searchIndex).CommandName) + 1
+                CommandPrefixLength = Len(ReportSettings.Commands(_searchIndex).CommandName) + 1
 
                 ' Commands are checked in index order and the first name that prefixes the label
-                ' wins. PaddingTop counts the leading slash.
-                If Left(DefaultLabel, PaddingTop) = "/" & ReportSettings.Commands(_searchIndex).CommandName Then
-                    ShiftAmount = _searchIndex
+                ' wins. CommandPrefixLength counts the leading slash.
+                If Left(Formula, CommandPrefixLength) = "/" & ReportSettings.Commands(_searchIndex).CommandName Then
+                    CommandIndex = _searchIndex
                     Exit For
                 End If
             End If
         Next
 
-        If ShiftAmount = 0 Then
-            _errorMessage = ReportSettings.Messages(546) & ": " & DefaultLabel
+        If CommandIndex = 0 Then
+            _errorMessage = ReportSettings.Messages(546) & ": " & Formula
             Return
         Else ' Extract subcommands
             ' Strips "/NAME" so only the subcommands remain, e.g. "/LAG 2" leaves " 2".
-            DefaultLabel = Right(DefaultLabel, Len(DefaultLabel) - PaddingTop)
-            FormatHelpers.ReplaceString(DefaultLabel, "| ")
-            FormatHelpers.ReplaceString(DefaultLabel, " |")
+            Formula = Right(Formula, Len(Formula) - CommandPrefixLength)
+            FormatHelpers.ReplaceString(Formula, "| ")
+            FormatHelpers.ReplaceString(Formula, " |")
         End If
 
         _errorMessage = ""
-        FormulaHelpers.ParseFormulaTokens(DefaultLabel, FrameDelay, TertiaryValues, SocketTimeout, _errorMessage)
+        FormulaHelpers.ParseFormulaTokens(Formula, SourceVarCount, TertiaryValues, ColumnLimit, _errorMessage)
 
         If _errorMessage = "" Then 'No reading errors in subcommands
 
-            If FrameDelay <> TargetCount Then
+            If SourceVarCount <> TargetCount Then
                 _errorMessage = ReportSettings.Messages(545)
                 Return
-            ElseIf FrameDelay < 1 Then 'No variables were selected, so no procesing is possible
+            ElseIf SourceVarCount < 1 Then 'No variables were selected, so no procesing is possible
                 _errorMessage = ReportSettings.Messages(544)
                 Return
             End If
 
-            ReDim ExtraValues(1)
+            ReDim RowVars(1)
 
-            For TimeoutSeconds = 1 To TargetCount
+            For LoopIndex = 1 To TargetCount
 
                 ' The source is read from the parsed variable, but the result goes to this
                 ' selected column, which is restored before writing back.
-                AlignmentPadding = SecondaryValues(TimeoutSeconds).VarNo
+                AlignmentPadding = TargetVars(LoopIndex).VarNo
                 'Reset the temporary result variable(procedure independent):
-                ExtraValues(1) = TertiaryValues(TimeoutSeconds)
-                Select Case ShiftAmount
+                RowVars(1) = TertiaryValues(LoopIndex)
+                Select Case CommandIndex
 
                     ' These transforms move or rank values without arithmetic, so text columns are
                     ' kept as text.
                     Case 44, 45, 48, 49
-                        ExtraValues(1).InternalType = _InternalType.TextOrNumeric
+                        RowVars(1).InternalType = _InternalType.TextOrNumeric
                 End Select
 
                 ' The arrays are 1-based and index 0 is unused.
-                ReDim DeferredList(FillLevel)
-                ReDim TaskQueue(FillLevel)
+                ReDim WorkValues(RangeRowCount)
+                ReDim SourceValues(RangeRowCount)
 
-                ExportHelpers.FillValueInfo(ExtraValues(1))
-                For TableIndex = 1 To FillLevel
-                    ExportHelpers.ApplyRowValues(TableIndex, 1, ExtraValues, TaggedObjects, TableCount)
-                    TaskQueue(TableIndex) = TaggedObjects(ExtraValues(1).VarNo)
+                ExportHelpers.FillValueInfo(RowVars(1))
+                For TableIndex = 1 To RangeRowCount
+                    ExportHelpers.ApplyRowValues(TableIndex, 1, RowVars, RowValues, MissingCount)
+                    SourceValues(TableIndex) = RowValues(RowVars(1).VarNo)
                 Next
 
                 'Program transform:
-                Select Case ShiftAmount
+                Select Case CommandIndex
                     ' An error stops the whole run, so later variables stay unchanged.
                     Case 44 : ShiftValuesForward() : If Len(_errorMessage) > 0 Then Return
                     Case 45 : ShiftValuesBackward() : If Len(_errorMessage) > 0 Then Return
@@ -148,32 +148,32 @@ Partial Friend NotInheritable Class ExpressionParser
                 End Select
 
                 ' Rows after the last filled result row are written back as missing.
-                Dim j As Integer = ExportHelpers.FindLastFilledRow(ExtraValues(1).VarNo, FillLevel)
+                Dim j As Integer = ExportHelpers.FindLastFilledRow(RowVars(1).VarNo, RangeRowCount)
 
-                ExtraValues(1).VarNo = AlignmentPadding
+                RowVars(1).VarNo = AlignmentPadding
 
-                ExportHelpers.FillValueInfo(ExtraValues(1))
+                ExportHelpers.FillValueInfo(RowVars(1))
 
-                For TableIndex = 1 To FillLevel
+                For TableIndex = 1 To RangeRowCount
                     'Write back file content 
                     If TableIndex <= j Then
-                        TaggedObjects(AlignmentPadding) = DeferredList(TableIndex)
+                        RowValues(AlignmentPadding) = WorkValues(TableIndex)
                     Else
-                        TaggedObjects(AlignmentPadding) = -1.7E+308
+                        RowValues(AlignmentPadding) = -1.7E+308
                     End If
-                    ExportHelpers.WriteRowValues(TableIndex, 1, ExtraValues, TaggedObjects)
+                    ExportHelpers.WriteRowValues(TableIndex, 1, RowVars, RowValues)
 
                     If TableIndex Mod 1000 = 0 Then
-                        ExportHelpers.ShowStatus("Reading data " & ExtraValues(1).VarNo & " row " & TableIndex, False, True)
+                        ExportHelpers.ShowStatus("Reading data " & RowVars(1).VarNo & " row " & TableIndex, False, True)
                     End If
 
                 Next TableIndex
 
-            Next TimeoutSeconds
+            Next LoopIndex
 
             ' The buffers are shrunk only after every variable has been processed.
-            ReDim DeferredList(0)
-            ReDim TaskQueue(0)
+            ReDim WorkValues(0)
+            ReDim SourceValues(0)
 
         End If
 
@@ -181,104 +181,104 @@ Partial Friend NotInheritable Class ExpressionParser
 
     Private Sub ShiftValuesForward() 'LAG_
 
-        LagLength = CInt(MathHelper.ParseIntegerPart(ResourceName))
+        LagLength = CInt(MathHelper.ParseIntegerPart(LagText))
 
         ' The shift must leave at least one row of data.
-        If LagLength > FillLevel - 1 Then
+        If LagLength > RangeRowCount - 1 Then
             _errorMessage = ReportSettings.Messages(547)
             Return
         End If
 
         For TableIndex = 1 To LagLength
             'Store an empty value for the first LagLength rows
-            DeferredList(TableIndex) = -1.7E+308
+            WorkValues(TableIndex) = -1.7E+308
 
         Next TableIndex
 
-        For TableIndex = LagLength + 1 To FillLevel
+        For TableIndex = LagLength + 1 To RangeRowCount
             ' With a lag of 2, row 3 takes row 1 and rows 1 and 2 are missing.
-            DeferredList(TableIndex) = TaskQueue(TableIndex - LagLength)
+            WorkValues(TableIndex) = SourceValues(TableIndex - LagLength)
         Next TableIndex
     End Sub
 
 
     Private Sub ShiftValuesBackward() 'LEAD_
-        LagLength = CInt(MathHelper.ParseIntegerPart(ResourceName))
+        LagLength = CInt(MathHelper.ParseIntegerPart(LagText))
 
-        If LagLength > FillLevel - 1 Then
+        If LagLength > RangeRowCount - 1 Then
             _errorMessage = ReportSettings.Messages(547)
             Return
         End If
 
-        For TableIndex = FillLevel - LagLength + 1 To FillLevel
+        For TableIndex = RangeRowCount - LagLength + 1 To RangeRowCount
             'Store an empty value for the last LagLength rows
-            DeferredList(TableIndex) = -1.7E+308
+            WorkValues(TableIndex) = -1.7E+308
 
         Next TableIndex
 
-        For TableIndex = 1 To FillLevel - LagLength
+        For TableIndex = 1 To RangeRowCount - LagLength
             ' With a lead of 2 over 5 rows, row 1 takes row 3 and rows 4 and 5 are missing.
-            DeferredList(TableIndex) = TaskQueue(TableIndex + LagLength)
+            WorkValues(TableIndex) = SourceValues(TableIndex + LagLength)
         Next TableIndex
     End Sub
 
 
     Private Sub ComputeWindowAverage()
-        LagLength = CInt(MathHelper.ParseIntegerPart(ResourceName))
+        LagLength = CInt(MathHelper.ParseIntegerPart(LagText))
 
-        If LagLength > FillLevel - 1 Then
+        If LagLength > RangeRowCount - 1 Then
             _errorMessage = ReportSettings.Messages(547)
             Return
         End If
 
         For TableIndex = 1 To LagLength
             'Store an empty value for the first LagLength rows
-            DeferredList(TableIndex) = -1.7E+308
+            WorkValues(TableIndex) = -1.7E+308
         Next TableIndex
 
         ' The window holds the LagLength rows ending at TableIndex. Starting at LagLength
         ' overwrites that row's marker, so only the first LagLength - 1 rows stay missing. With a
         ' window of 3, row 3 is the mean of rows 1 to 3, or of rows 1 and 3 if row 2 is missing.
-        For TableIndex = LagLength To FillLevel
+        For TableIndex = LagLength To RangeRowCount
             Density = 0
-            BatchSize = 0
+            WindowCount = 0
             For _searchIndex = 1 To LagLength
-                _currentValue = TaskQueue(TableIndex - _searchIndex + 1)
-                If TaskQueue(TableIndex - _searchIndex + 1) <> -1.7E+308 Then
-                    BatchSize += 1
+                _currentValue = SourceValues(TableIndex - _searchIndex + 1)
+                If SourceValues(TableIndex - _searchIndex + 1) <> -1.7E+308 Then
+                    WindowCount += 1
                     Density += _currentValue
                 End If
             Next _searchIndex
-            If BatchSize > 0 Then
-                Density /= BatchSize
+            If WindowCount > 0 Then
+                Density /= WindowCount
             Else
                 ' A window with no valid values gives a missing result, not zero.
                 Density = -1.7E+308
             End If
-            DeferredList(TableIndex) = Density
+            WorkValues(TableIndex) = Density
         Next TableIndex
 
     End Sub
 
     Private Sub CompactValidValues()
-        RankUtilities.SortValues(ExtraValues(1).DataType, FillLevel, TaskQueue)
+        RankUtilities.SortValues(RowVars(1).DataType, RangeRowCount, SourceValues)
 
-        ColorDepth = 0 'Number of valid values in reconstructed variable.
+        ValidCount = 0 'Number of valid values in reconstructed variable.
 
         'Loop an original variable to find missing value:
-        For TableIndex = 1 To FillLevel
+        For TableIndex = 1 To RangeRowCount
             _isMissing = False
 
-            Select Case VarType(TaskQueue(TableIndex))
+            Select Case VarType(SourceValues(TableIndex))
                 Case VariantType.Short, VariantType.Integer, _
                      VariantType.Single, VariantType.Double, _
                      VariantType.Currency, VariantType.Date
-                    If TaskQueue(TableIndex) = -1.7E+308 Then
+                    If SourceValues(TableIndex) = -1.7E+308 Then
                         _isMissing = True
                     End If
                 Case VariantType.String
 
-                    If TaskQueue(TableIndex) = "" Then
+                    If SourceValues(TableIndex) = "" Then
                         _isMissing = True
                     End If
                 Case Else
@@ -288,36 +288,36 @@ Partial Friend NotInheritable Class ExpressionParser
 
             'Only if a single value is not missing:
             If Not _isMissing Then
-                ColorDepth += 1
+                ValidCount += 1
                 ' Valid values are packed upward in their original order, e.g. 5, missing, 7
                 ' becomes 5, 7, missing.
-                DeferredList(ColorDepth) = TaskQueue(TableIndex)
+                WorkValues(ValidCount) = SourceValues(TableIndex)
             End If
         Next TableIndex
 
         'In the rest fields there are the remainings of original data vector:
-        For TableIndex = ColorDepth + 1 To FillLevel
-            DeferredList(TableIndex) = -1.7E+308
+        For TableIndex = ValidCount + 1 To RangeRowCount
+            WorkValues(TableIndex) = -1.7E+308
         Next TableIndex
     End Sub
 
     ' The rank, normal-score and standardizing transforms. Like the other program transforms they
-    ' read the variable from TaskQueue(1..FillLevel) and write the result to DeferredList; a missing
+    ' read the variable from SourceValues(1..RangeRowCount) and write the result to WorkValues; a missing
     ' value (-1.7E+308, text or empty) stays missing and is left out of the ranks and the moments.
 
-    ''' <summary>Reads the valid numbers of TaskQueue: their values and rows, 1-based.</summary>
+    ''' <summary>Reads the valid numbers of SourceValues: their values and rows, 1-based.</summary>
     Private Function CollectValidNumbers(ByRef values() As Double, ByRef rows() As Integer) As Integer
         Dim n As Integer = 0
-        ReDim values(FillLevel)
-        ReDim rows(FillLevel)
-        For row As Integer = 1 To FillLevel
-            DeferredList(row) = -1.7E+308
-            Select Case VarType(TaskQueue(row))
+        ReDim values(RangeRowCount)
+        ReDim rows(RangeRowCount)
+        For row As Integer = 1 To RangeRowCount
+            WorkValues(row) = -1.7E+308
+            Select Case VarType(SourceValues(row))
                 Case VariantType.Short, VariantType.Integer, VariantType.Long, _
                      VariantType.Single, VariantType.Double, VariantType.Decimal
-                    If CDbl(TaskQueue(row)) <> -1.7E+308 Then
+                    If CDbl(SourceValues(row)) <> -1.7E+308 Then
                         n += 1
-                        values(n) = CDbl(TaskQueue(row))
+                        values(n) = CDbl(SourceValues(row))
                         rows(n) = row
                     End If
             End Select
@@ -354,7 +354,7 @@ Partial Friend NotInheritable Class ExpressionParser
         Dim n As Integer = CollectValidNumbers(values, rows)
         Dim ranks() As Double = AverageRanks(n, values)
         For k As Integer = 1 To n
-            DeferredList(rows(k)) = ranks(k)
+            WorkValues(rows(k)) = ranks(k)
         Next k
     End Sub
 
@@ -367,7 +367,7 @@ Partial Friend NotInheritable Class ExpressionParser
         Dim n As Integer = CollectValidNumbers(values, rows)
         Dim ranks() As Double = AverageRanks(n, values)
         For k As Integer = 1 To n
-            DeferredList(rows(k)) = MathHelper2.InverseNormal((ranks(k) - 0.375) / (n + 0.25))
+            WorkValues(rows(k)) = MathHelper2.InverseNormal((ranks(k) - 0.375) / (n + 0.25))
         Next k
     End Sub
 
@@ -392,7 +392,7 @@ Partial Friend NotInheritable Class ExpressionParser
         Dim sd As Double = Math.Sqrt(ss / (n - 1))
         If sd = 0 Then Return
         For k As Integer = 1 To n
-            DeferredList(rows(k)) = (values(k) - mean) / sd
+            WorkValues(rows(k)) = (values(k) - mean) / sd
         Next k
     End Sub
 #End Region

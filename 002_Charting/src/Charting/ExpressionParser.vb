@@ -7,46 +7,46 @@ Namespace Charting
         ''' initializer. Each starts at its Visual Basic default: False, 0, 0.0, or Nothing for
         ''' strings and objects.
         ''' </summary>
-        Private IsReady As Boolean
-        Private RetryLimit As Integer
-        Private TitleText As String
-        Private MaxItems As Integer
-        Private LabelText As String
-        Private StartIndex As Integer
-        Private SourcePath As String
-        Private TargetPath As String
-        Private OffsetX As Integer
-        Private OffsetY As Integer
-        Private LeftMargin As Integer
-        Private TopMargin As Integer
-        Private RightMargin As Integer
-        Private BottomMargin As Integer
-        Private PageWidth As Integer
-        Private PageHeight As Integer
-        Private FooterText As String
-        Private HeaderHeight As Integer
-        Private ColumnCount As Integer
-        Private RowCount As Integer
-        Private CellSpacing As Integer
-        Private CellPadding As Integer
-        Private BorderWidth As Integer
+        Private QuietMode As Boolean
+        Private TermSlot As Integer
+        Private TermText As String
+        Private RangeMarkPos As Integer
+        Private LeftSide As String
+        Private RightSideLength As Integer
+        Private RightSideUpper As String
+        Private RightSide As String
+        Private ConditionSepPos As Integer
+        Private UpperMatched As Integer
+        Private LowerMatched As Integer
+        Private HasValue As Integer
+        Private IsNumericValue As Integer
+        Private SourceColumnNo As Integer
+        Private ExtraIndex As Integer
+        Private TargetColumnNo As Integer
+        Private ConditionText As String
+        Private ConditionEnd As Integer
+        Private ConditionIndex As Integer
+        Private RowVarCount As Integer
+        Private ConditionCount As Integer
+        Private ArgumentsLength As Integer
+        Private SeparatorPos As Integer
         Private BorderStyle As Integer
         Private Separator As String
-        Private ZoomLevel As Integer
+        Private FunctionPos As Integer
         Private Rotation As Integer
         Private Brightness As Integer
         Private Contrast As Integer
         Private Threshold As Integer
         Private ScaleFactor As Double
         Private Resolution As Integer
-        Private Opacity As Double
-        Private Tolerance As Double
-        Private Weight As Double
-        Private Ratio As Double
-        Private FirstPageNumber As Integer
-        Private LastPageNumber As Integer
-        Private MinWidth As Integer
-        Private MaxWidth As Integer
+        Private MedianInput3 As Double
+        Private MedianResult As Double
+        Private MedianInput2 As Double
+        Private MedianInput1 As Double
+        Private NextRegular As Integer
+        Private LastRegular As Integer
+        Private FirstRegular As Integer
+        Private PointCount As Integer
         Private ThresholdRatio As Double
         Private DecayRate As Double
         Private Gamma As Double
@@ -58,159 +58,152 @@ Namespace Charting
         Private Elevation As Double
         Private Azimuth As Double
         Private _isMissing As Boolean
-        Private ColorDepth As Integer
-        Private BatchSize As Integer
+        Private ValidCount As Integer
+        Private WindowCount As Integer
         Private Density As Double
-        Private TimeoutSeconds As Integer
-        Private FrameDelay As Integer
-        Private ShiftAmount As Integer
-        Private PaddingTop As Integer
+        Private LoopIndex As Integer
+        Private SourceVarCount As Integer
+        Private CommandIndex As Integer
+        Private CommandPrefixLength As Integer
         Private PaddingLeft As Integer
-        Private PaddingRight As Integer
-        Private PaddingBottom As Integer
-        Private ChunkSize As Integer
-        Private ChunkCount As Integer
-        Private Elasticity As Double
-        Private ScanCount As Integer
-        Private ScanIndex As Integer
+        Private SourcePosition As Integer
+        Private SourceRow As Integer
+        Private PickedPosition As Integer
+        Private BlockLength As Integer
+        Private ParsedNumber As Double
+        Private BlockCount As Integer
+        Private PositionInBlock As Integer
         Private LineCount As Integer
-        Private Bias As Double
-        Private SliceCount As Integer
-        Private SliceIndex As Integer
-        Private Coefficient As Double
-        Private ConfigPath As String
-        Private Generation As Integer
+        Private OutputLength As Double
+        Private MergedVarCount As Integer
+        Private ListVarCount As Integer
+        Private OutputMode As Double
+        Private ListText As String
+        Private FullLength As Integer
         Private ProfileName As String
-        Private RetryCount As Integer
-        Private SessionId As Integer
-        Private HostName As String
-        Private PortNumber As Integer
-        Private ChannelCount As Integer
-        Private ReadTimeout As Integer
-        Private UserAlias As String
-        Private WriteTimeout As Integer
-        Private BufferSize As Integer
-        Private BufferOffset As Integer
-        Private FileCount As Integer
-        Private FileIndex As Integer
-        Private Latitude As Double
-        Private Longitude As Double
-        Private DisplayTitle As String
-        Private DisplaySubtitle As String
-        Private RecordCount As Integer
-        Private RecordIndex As Integer
-        Private RecordLimit As Integer
-        ''' <summary>
-        ''' This field and _errorMessage below are two separate fields, so writing one leaves the
-        ''' other unchanged.
-        ''' </summary>
-        Private ErrorMessage As String
-        Private ErrorCode As Integer
-        Private WarningCount As Integer
-        Private InfoCount As Integer
-        Private CounterValue As Integer
-        Private ReportTitle As String
-        Private ReportFooter As String
-        Private ExpiryDays As Integer
+        Private ScanLimit As Integer
+        Private TokenPrecedence As Integer
+        Private StackedOperator As String
+        Private StackedIndex As Integer
+        Private NextStackSlot As Integer
+        Private NextOutputSlot As Integer
+        Private ScanChar As String
+        Private ScanPos As Integer
+        Private SeparatorCount As Integer
+        Private FunctionIndex As Integer
+        Private OpenParenPos As Integer
+        Private TokenCount As Integer
+        Private LastColumn As Double
+        Private FirstColumn As Double
+        Private LastColumnText As String
+        Private FirstColumnText As String
+        Private RangeMarkCount As Integer
+        Private LowestUsedVar As Integer
+        Private HighestUsedVar As Integer
+        Private ColumnRefText As String
+        Private VarNumber As Integer
+        Private FilledRowCount As Integer
+        Private UsedVarCapacity As Integer
+        Private FunctionStartKind As Integer
+        Private NextChar As String
+        Private TokenText As String
+        Private FirstMarkSeen As Integer
         Private Description As String
         Private Comment As String
-        Private Revision As Integer
-        Private Author As String
-        Private License As String
-        Private MajorVersion As Integer
-        Private MinorVersion As Integer
-        Private Tag As String
-        Private LinkCount As Integer
+        Private FormulaPos As Integer
+        Private AngleReplacement As String
+        Private AngleText As String
+        Private ParenDepth As Integer
+        Private AngleStart As Integer
+        Private TaggedName As String
+        Private FunctionArgCount As Integer
         Private ItemCount As Integer
-        Private ItemIndex As Integer
-        Private ResourceName As String
-        Private ResourceVersion As Integer
-        Private StatusCode As Integer
-        Private StatusFlags As Integer
-        Private HeaderSize As Integer
-        Private HeaderOffset As Integer
-        Private Checksum As Integer
-        Private ChecksumSeed As Integer
-        Private ContentType As String
-        Private EncodingName As String
-        Private MimeType As String
-        Private ByteCount As Integer
-        Private StreamPosition As Integer
-        Private StreamLength As Integer
-        Private StreamFlags As Integer
+        Private FormulaLength As Integer
+        Private LagText As String
+        Private LeadingMissingCount As Integer
+        Private RangeEndPos As Integer
+        Private RangeCommaPos As Integer
+        Private RangeLast As Integer
+        Private RangeFirst As Integer
+        Private MarkerPos As Integer
+        Private RangeSpan As Integer
+        Private RangeText As String
+        Private TokenKind As String
+        Private CurrentToken As String
+        Private LookupIndex As Integer
+        Private NextValueSlot As Integer
+        Private ColumnRefCount As Integer
+        Private LookupCount As Integer
         Private AlignmentPadding As Integer
-        Private TableCount As Integer
+        Private MissingCount As Integer
         Private TableIndex As Integer
         ''' <summary>
         ''' Friend, unlike its neighbours, so any code in the assembly can read or overwrite this
         ''' value, not only this class.
         ''' </summary>
-        Friend ExportedLimit As Integer
-        Private ReserveCount As Integer
-        Private ReserveIndex As Integer
+        Friend UsedVarCount As Integer
+        Private TokenIndex As Integer
+        Private LastPostfixIndex As Integer
         Private OwnerName As String
         Private _searchIndex As Integer
-        Private GroupCount As Integer
-        Private GroupIndex As Integer
-        Private BackupPath As String
-        Private ThrottleLimit As Integer
-        Private ThrottleCount As Integer
-        Private ThrottleWindow As Integer
-        Private ThrottleOffset As Integer
-        Private WeightIndex As Integer
-        Private FillLevel As Integer
+        Private UsesRangeVariable As Integer
+        Private FormVariant As Integer
+        Private FormulaAsTyped As String
+        Private QuotedTextCount As Integer
+        Private StartRow As Integer
+        Private EndRow As Integer
+        Private EvalFlag As Integer
+        Private RowLimit As Integer
+        Private RangeRowCount As Integer
         Private FillCount As Integer
-        ''' <summary>
-        ''' This is a separate field from ErrorMessage above, despite the similar name.
-        ''' </summary>
         Private _errorMessage As String
-        Private SocketTimeout As Integer
-        Private SocketPort As Integer
+        Private ColumnLimit As Integer
+        Private TokenCapacity As Integer
         ''' <summary>
         ''' None of these arrays is declared with bounds, so each is Nothing until some part of the
         ''' class assigns or ReDims it. Reading its Length or an element before then throws a
         ''' NullReferenceException.
         ''' </summary>
-        Private PrimaryRecords() As ImportSettings.Condition
-        Private ValueBuffer() As ValueModule.ValueType
-        Private SecondaryValues() As ValueModule.ValueType
+        Private Conditions() As ImportSettings.Condition
+        Private ListVars() As ValueModule.ValueType
+        Private TargetVars() As ValueModule.ValueType
         Private TertiaryValues() As ValueModule.ValueType
-        Private ExtraValues() As ValueModule.ValueType
+        Private RowVars() As ValueModule.ValueType
         Private ObjectItems() As Object
         Private IndexList() As Integer
-        Private OrderIndices() As Integer
-        Private TaggedObjects() As Object
+        Private LastFilledRows() As Integer
+        Private RowValues() As Object
         Private _currentValue As Object
         ''' <summary>
-        ''' Friend like ExportedLimit, so other types in the assembly can replace this array or
+        ''' Friend like UsedVarCount, so other types in the assembly can replace this array or
         ''' change its elements in place.
         ''' </summary>
-        Friend SortedOffsets() As Integer
-        Private Weights() As Object
-        Private CachedItem As Object
-        Private CachedEntry As Object
-        Private ActiveHandle As Object
-        Private LastResult As Object
-        Private PendingRequest As Object
-        Private ActiveContext As Object
-        Private ItemQueue() As Object
-        Private TaskQueue() As Object
+        Friend UsedVarNumbers() As Integer
+        Private FunctionColumnValues() As Object
+        Private FunctionArg1 As Object
+        Private FunctionArg2 As Object
+        Private FunctionArg3 As Object
+        Private FunctionArg4 As Object
+        Private FallbackValue As Object
+        Private ResultValue As Object
+        Private ValueStack() As Object
+        Private SourceValues() As Object
         Private CallbackList() As Object
-        Private DeferredList() As Object
-        Private DefaultValue As Object
+        Private WorkValues() As Object
+        Private SourceValue As Object
         ''' <summary>
-        ''' This is a separate array from ValueBuffer. Assigning one array variable to another
+        ''' This is a separate array from ListVars. Assigning one array variable to another
         ''' shares the same instance rather than copying its elements.
         ''' </summary>
         Private ValueSnapshot() As ValueModule.ValueType
         Private RecordEntries() As ImportSettings.RecordEntry
         Private KeyNames() As String
-        Private ValueNames() As String
-        Private TagNames() As String
-        Private ColumnNames() As String
+        Private OperatorStack() As String
+        Private PostfixTokens() As String
+        Private Tokens() As String
         Private LookupTable() As Object
         Private SectionRecords() As ImportSettings.SectionRecord
-        Private ScanOffset As Integer
-        Private DefaultLabel As String
+        Private FormulaColumn As Integer
+        Private Formula As String
     End Class
 End Namespace
