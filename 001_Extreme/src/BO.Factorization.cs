@@ -7,7 +7,7 @@ namespace Extreme
 {
     /// <summary>
     /// Real triangular inversion and block reflector routines that the BO and RQ parts call
-    /// under these overloads (the complex ones are in BO.7 and BO.11).
+    /// under these overloads (the complex ones are in BO.ComplexDivideAndConquerAndTriangularInverse and BO.BlockReflector).
     /// </summary>
     internal partial class BO<A>
     {

@@ -7,8 +7,8 @@ using Extreme.Mathematics.LinearAlgebra.Implementation;
 namespace Extreme
 {
     /// <summary>
-    /// The routines that the generalized SVD (DGGSVD and its preprocessing DGGSVP in BO.18) calls
-    /// and no other part holds: DGEQR2, DGERQ2, DORMR2, DLAPMT, DGEQPF, DLASV2 (V, which BO.4
+    /// The routines that the generalized SVD (DGGSVD and its preprocessing DGGSVP in BO.MachineConstantsAndGeneralizedSvd) calls
+    /// and no other part holds: DGEQR2, DGERQ2, DORMR2, DLAPMT, DGEQPF, DLASV2 (V, which BO.ComplexGeneralizedSvdRotations
     /// calls too), DLAGS2, DLAPLL and DTGSJA. Pivots are 1-based, as in the other parts.
     /// </summary>
     internal partial class BO<A>

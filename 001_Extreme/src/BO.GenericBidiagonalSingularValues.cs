@@ -7,7 +7,7 @@ using Extreme.Mathematics.LinearAlgebra.Implementation;
 namespace Extreme
 {
     /// <summary>
-    /// The bidiagonal singular value routines that the divide and conquer (BO.12, BO.13) calls:
+    /// The bidiagonal singular value routines that the divide and conquer (BO.BidiagonalDivideAndConquer, BO.BidiagonalMerge) calls:
     /// the QR iteration DBDSQR, the secular equation DLASD4/DLASD5 and the merge DLASD1 with
     /// DLASD2 and DLASD3, in the form of the double ones (RQ.BidiagonalSingularValues).
     /// </summary>

@@ -6,7 +6,7 @@ using Extreme.Mathematics.Generic;
 namespace Extreme
 {
     /// <summary>
-    /// ZLATBS, which the complex band condition estimate ZGBCON (BO.O) calls, in the form of the
+    /// ZLATBS, which the complex band condition estimate ZGBCON (BO.ComplexPivotedQRAndBandLU) calls, in the form of the
     /// double complex one (RQ.ComplexBandTriangularSolve).
     /// </summary>
     internal partial class BO<A>

@@ -7,9 +7,9 @@ using Extreme.Mathematics.LinearAlgebra.Implementation;
 namespace Extreme
 {
     /// <summary>
-    /// The divide and conquer for complex eigenvectors that ZSTEDC (BO.7) calls: ZLAED0 with the
+    /// The divide and conquer for complex eigenvectors that ZSTEDC (BO.ComplexDivideAndConquerAndTriangularInverse) calls: ZLAED0 with the
     /// merge ZLAED7, its deflation ZLAED8 and the product ZLACRM, in the form of the double ones
-    /// (RQ.5, RQ.SecularEquation, RQ.2).
+    /// (RQ.ComplexDivideAndConquer, RQ.SecularEquation, RQ.ComplexPanelReductions).
     /// </summary>
     internal partial class BO<A>
     {

@@ -10,7 +10,7 @@ namespace Extreme
     /// The complex routines that GenericLapack calls as BO&lt;T&gt;.Getri, Gecon, Geqrf, Trcon, Potrf,
     /// Potri, Pocon, Pbtrf and Pbcon (ZGETRI, ZGECON, ZGEQRF, ZTRCON, ZPOTRF, ZPOTRI, ZPOCON, ZPBTRF,
     /// ZPBCON), with ZLATRS, ZPOTF2 and ZPBTF2, in the form of the double complex ones (ManagedLapack.RQ,
-    /// RQ.ComplexLU, RQ.10, QR.WZZ, RQ.9, RQ.ComplexReflectors).
+    /// RQ.ComplexLU, RQ.ComplexTriangularSolvesAndReflectorProducts, RQ.ComplexCholeskyAndTridiagonalQL, RQ.HermitianEigenvaluesAndBandCholesky, RQ.ComplexReflectors).
     /// </summary>
     internal partial class BO<A>
     {

@@ -7,12 +7,12 @@ using Extreme.Mathematics.LinearAlgebra.Implementation;
 namespace Extreme
 {
     /// <summary>
-    /// The complex Hessenberg routines that the Schur factorization (BO.3, BO_A_, BO.8) calls: the
+    /// The complex Hessenberg routines that the Schur factorization (BO.ComplexMultishiftQRAndScaledNorms, BO.ComplexEarlyDeflation, BO.ComplexSchurAndNormEstimate) calls: the
     /// single-shift QR ZLAHQR, the reduction ZGEHRD, the products with its Q (ZUNMHR, called as
     /// DORMHR), ZUNMQR and ZUNMQL (with ZUNM2L, ZLARFT and ZLARFB), in the form of the double
-    /// complex ones (RQ.ComplexDrivers, RQ.10, RQ.ComplexReflectors, RQ.HermitianTridiagonal);
+    /// complex ones (RQ.ComplexDrivers, RQ.ComplexTriangularSolvesAndReflectorProducts, RQ.ComplexReflectors, RQ.HermitianTridiagonal);
     /// and the small-window deflation ZLAQR2 and the multishift sweep ZLAQR5 with ZLAQR1, which
-    /// no file holds (ZLAQR2 follows ZLAQR3 in BO_A_).
+    /// no file holds (ZLAQR2 follows ZLAQR3 in BO.ComplexEarlyDeflation).
     /// </summary>
     internal partial class BO<A>
     {
@@ -889,7 +889,7 @@ namespace Extreme
         }
 
         /// <summary>
-        /// ZLAQR2: the aggressive early deflation of ZLAQR3 (BO_A_) for the small windows of
+        /// ZLAQR2: the aggressive early deflation of ZLAQR3 (BO.ComplexEarlyDeflation) for the small windows of
         /// ZLAQR4: the same steps, with the window always reduced to Schur form by the single
         /// shift QR (ZLAHQR) rather than by ZLAQR4.
         /// </summary>

@@ -9,7 +9,7 @@ namespace Extreme
     /// <summary>
     /// The complex singular value driver that GenericLapack calls as BO&lt;T&gt;.Gesdd (ZGESDD), with the
     /// bidiagonal reduction ZGEBRD (ZGEBD2, ZLABRD), ZUNGBR with ZUNGLQ and ZUNGL2, and the product
-    /// ZLARCM, in the form of the double complex ones (RQ.ComplexDrivers, RQ.11, RQ.2, RQ.3).
+    /// ZLARCM, in the form of the double complex ones (RQ.ComplexDrivers, RQ.UnitaryFactors, RQ.ComplexPanelReductions, RQ.ComplexGeneralizedSvdHelpers).
     /// </summary>
     internal partial class BO<A>
     {

@@ -6,7 +6,7 @@ using Extreme.Mathematics.Generic;
 namespace Extreme
 {
     /// <summary>
-    /// The dqds steps that DLASQ2 (BO.Method1) calls: DLASQ3 (deflation, shift and one step),
+    /// The dqds steps that DLASQ2 (BO.DqdsDriver) calls: DLASQ3 (deflation, shift and one step),
     /// DLASQ4 (the shift), DLASQ5 (one shifted dqds step) and DLASQ6 (one unshifted dqd step that
     /// guards against underflow). I0, N0 and PP are the one-based values of the published
     /// routines; z(k) below is the Fortran Z(K), that is Z[k - 1].

@@ -7,8 +7,8 @@ using Extreme.Mathematics.LinearAlgebra.Implementation;
 namespace Extreme
 {
     /// <summary>
-    /// The panel step ZLAHEF of the Hermitian indefinite factorization ZHETRF (BO_1), in the form
-    /// of the double complex one (RQ.4).
+    /// The panel step ZLAHEF of the Hermitian indefinite factorization ZHETRF (BO.ComplexGeneralizedSvdAndHermitianFactorization), in the form
+    /// of the double complex one (RQ.ComplexTriangularProductAndHermitianPanel).
     /// </summary>
     internal partial class BO<A>
     {

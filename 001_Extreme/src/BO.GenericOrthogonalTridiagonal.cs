@@ -8,7 +8,7 @@ namespace Extreme
 {
     /// <summary>
     /// The product with the orthogonal matrix of the symmetric tridiagonal reduction that DSYEVD
-    /// (Extreme.BO) calls: DORMTR, with DORMQL and DORM2L, in the form of the double ones
+    /// (BO.SymmetricTridiagonalAndEigenvalues) calls: DORMTR, with DORMQL and DORM2L, in the form of the double ones
     /// (RQ.SymmetricTridiagonal).
     /// </summary>
     internal partial class BO<A>

@@ -9,7 +9,7 @@ namespace Extreme
     /// <summary>
     /// The triangular solve with scaling DLATRS and the condition estimates that GenericLapack calls
     /// as BO&lt;T&gt;.Gecon, Trcon and Pocon (DGECON, DTRCON, DPOCON), in the form of the double ones
-    /// (RQ.12, rq.14, RQ.TriangularCholesky).
+    /// (RQ.ReflectorsAndScaledTriangularSolve, RQ.LUAndBidiagonalDivideAndConquer, RQ.TriangularCholesky).
     /// </summary>
     internal partial class BO<A>
     {

@@ -7,7 +7,7 @@ using Extreme.Mathematics.LinearAlgebra.Implementation;
 namespace Extreme
 {
     /// <summary>
-    /// The symmetric tridiagonal eigensolvers that the divide and conquer routines (BO.16, BO.7)
+    /// The symmetric tridiagonal eigensolvers that the divide and conquer routines (BO.TridiagonalDivideAndConquerAndPanel, BO.ComplexDivideAndConquerAndTriangularInverse)
     /// call: DSTERF, DSTEQR and DSTEDC, with the merge DLAED1 and its update DLAED3, in the form
     /// of the double ones (RQ.TridiagonalEigenvalues, RQ.TridiagonalDivideAndConquer).
     /// </summary>

@@ -6,7 +6,7 @@ namespace Extreme
 {
     /// <summary>
     /// Double forms of BO's tridiagonal auxiliaries (DLANST, DLASRT, DLAE2, DLAEV2) and the
-    /// complex ZLASET, which the RQ ports call while BO&lt;double&gt; waits for BO.18.
+    /// complex ZLASET, which the RQ ports call while BO&lt;double&gt; waits for BO.MachineConstantsAndGeneralizedSvd.
     /// </summary>
     internal partial class RQ
     {
