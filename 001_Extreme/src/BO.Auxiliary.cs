@@ -6,7 +6,7 @@ using Extreme.Mathematics.LinearAlgebra.Implementation;
 namespace Extreme
 {
     /// <summary>
-    /// Auxiliary LAPACK routines that the other parts of BO (and RQ, which derives from
+    /// Auxiliary LAPACK routines that the other parts of BO (and LapackRoutines, which derives from
     /// BO&lt;double&gt;) call under these overloads.
     /// </summary>
     internal partial class BO<A>

@@ -6,7 +6,7 @@ using Extreme.Mathematics.LinearAlgebra.Implementation;
 namespace Extreme
 {
     /// <summary>
-    /// Real triangular inversion and block reflector routines that the BO and RQ parts call
+    /// Real triangular inversion and block reflector routines that the BO and LapackRoutines parts call
     /// under these overloads (the complex ones are in BO.ComplexDivideAndConquerAndTriangularInverse and BO.BlockReflector).
     /// </summary>
     internal partial class BO<A>

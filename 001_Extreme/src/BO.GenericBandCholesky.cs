@@ -7,7 +7,7 @@ namespace Extreme
 {
     /// <summary>
     /// The real band Cholesky factorization that GenericLapack calls as BO&lt;T&gt;.Pbtrf (DPBTRF
-    /// with DPBTF2), in the form of RQ's double one.
+    /// with DPBTF2), in the form of LapackRoutines' double one.
     /// </summary>
     internal partial class BO<A>
     {

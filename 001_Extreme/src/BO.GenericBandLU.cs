@@ -7,7 +7,7 @@ namespace Extreme
 {
     /// <summary>
     /// The real band LU factorization that GenericLapack calls as BO&lt;T&gt;.Gbtrf (DGBTRF with
-    /// DGBTF2), in the form of the double one in RQ.BandLUAndPivotedQR.
+    /// DGBTF2), in the form of the double one in LapackRoutines.BandLUAndPivotedQR.
     /// </summary>
     internal partial class BO<A>
     {

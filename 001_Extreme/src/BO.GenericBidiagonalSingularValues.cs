@@ -9,7 +9,7 @@ namespace Extreme
     /// <summary>
     /// The bidiagonal singular value routines that the divide and conquer (BO.BidiagonalDivideAndConquer, BO.BidiagonalMerge) calls:
     /// the QR iteration DBDSQR, the secular equation DLASD4/DLASD5 and the merge DLASD1 with
-    /// DLASD2 and DLASD3, in the form of the double ones (RQ.BidiagonalSingularValues).
+    /// DLASD2 and DLASD3, in the form of the double ones (LapackRoutines.BidiagonalSingularValues).
     /// </summary>
     internal partial class BO<A>
     {

@@ -7,7 +7,7 @@ namespace Extreme
 {
     /// <summary>
     /// The real inverse from a Cholesky factor that GenericLapack calls as BO&lt;T&gt;.Potri
-    /// (DPOTRI with DLAUUM and DLAUU2), in the form of RQ's double one.
+    /// (DPOTRI with DLAUUM and DLAUU2), in the form of LapackRoutines' double one.
     /// </summary>
     internal partial class BO<A>
     {

@@ -7,7 +7,7 @@ namespace Extreme
 {
     /// <summary>
     /// ZLATBS, which the complex band condition estimate ZGBCON (BO.ComplexPivotedQRAndBandLU) calls, in the form of the
-    /// double complex one (RQ.ComplexBandTriangularSolve).
+    /// double complex one (LapackRoutines.ComplexBandTriangularSolve).
     /// </summary>
     internal partial class BO<A>
     {

@@ -9,7 +9,7 @@ namespace Extreme
     /// <summary>
     /// The divide and conquer for complex eigenvectors that ZSTEDC (BO.ComplexDivideAndConquerAndTriangularInverse) calls: ZLAED0 with the
     /// merge ZLAED7, its deflation ZLAED8 and the product ZLACRM, in the form of the double ones
-    /// (RQ.ComplexDivideAndConquer, RQ.SecularEquation, RQ.ComplexPanelReductions).
+    /// (LapackRoutines.ComplexDivideAndConquer, LapackRoutines.SecularEquation, LapackRoutines.ComplexPanelReductions).
     /// </summary>
     internal partial class BO<A>
     {

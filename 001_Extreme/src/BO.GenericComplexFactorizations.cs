@@ -10,7 +10,7 @@ namespace Extreme
     /// The complex routines that GenericLapack calls as BO&lt;T&gt;.Getri, Gecon, Geqrf, Trcon, Potrf,
     /// Potri, Pocon, Pbtrf and Pbcon (ZGETRI, ZGECON, ZGEQRF, ZTRCON, ZPOTRF, ZPOTRI, ZPOCON, ZPBTRF,
     /// ZPBCON), with ZLATRS, ZPOTF2 and ZPBTF2, in the form of the double complex ones (ManagedLapack.RQ,
-    /// RQ.ComplexLU, RQ.ComplexTriangularSolvesAndReflectorProducts, RQ.ComplexCholeskyAndTridiagonalQL, RQ.HermitianEigenvaluesAndBandCholesky, RQ.ComplexReflectors).
+    /// LapackRoutines.ComplexLU, LapackRoutines.ComplexTriangularSolvesAndReflectorProducts, LapackRoutines.ComplexCholeskyAndTridiagonalQL, LapackRoutines.HermitianEigenvaluesAndBandCholesky, LapackRoutines.ComplexReflectors).
     /// </summary>
     internal partial class BO<A>
     {
@@ -1562,7 +1562,7 @@ namespace Extreme
                     // part of the column. Only the real part is kept, since the Hermitian diagonal
                     // is real.
                         diagonal = (matrix[column, column].Re - operations.ConjugateDotProduct(column, matrix.Column(column), matrix.Column(column))).Re;
-                    // The pivot is rejected when it is non-positive or when the RQ.O(double) check
+                    // The pivot is rejected when it is non-positive or when the LapackRoutines.O(double) check
                     // on it returns true. In either case the failing value is stored and info is
                     // set to the 1-based column.
                     if (le(diagonal, zero) || Operations<A>.IsNaN(diagonal))

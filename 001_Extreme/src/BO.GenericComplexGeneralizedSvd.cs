@@ -9,7 +9,7 @@ namespace Extreme
     /// The steps of the complex generalized SVD ZGGSVD (BO.ComplexGeneralizedSvdAndHermitianFactorization): the preprocessing ZGGSVP and the
     /// Jacobi-type iteration ZTGSJA, with ZUNG2R, ZUNMR2 and ZLAPMT, in the form of the real ones
     /// (DGGSVP in BO.MachineConstantsAndGeneralizedSvd, DTGSJA and DORMR2 in BO.GeneralizedSvd) and of the double complex ZUNG2R
-    /// (RQ.ComplexTriangularSolvesAndReflectorProducts), with the conjugations of the complex case.
+    /// (LapackRoutines.ComplexTriangularSolvesAndReflectorProducts), with the conjugations of the complex case.
     /// </summary>
     internal partial class BO<A>
     {

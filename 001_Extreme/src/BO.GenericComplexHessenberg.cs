@@ -10,7 +10,7 @@ namespace Extreme
     /// The complex Hessenberg routines that the Schur factorization (BO.ComplexMultishiftQRAndScaledNorms, BO.ComplexEarlyDeflation, BO.ComplexSchurAndNormEstimate) calls: the
     /// single-shift QR ZLAHQR, the reduction ZGEHRD, the products with its Q (ZUNMHR, called as
     /// DORMHR), ZUNMQR and ZUNMQL (with ZUNM2L, ZLARFT and ZLARFB), in the form of the double
-    /// complex ones (RQ.ComplexDrivers, RQ.ComplexTriangularSolvesAndReflectorProducts, RQ.ComplexReflectors, RQ.HermitianTridiagonal);
+    /// complex ones (LapackRoutines.ComplexDrivers, LapackRoutines.ComplexTriangularSolvesAndReflectorProducts, LapackRoutines.ComplexReflectors, LapackRoutines.HermitianTridiagonal);
     /// and the small-window deflation ZLAQR2 and the multishift sweep ZLAQR5 with ZLAQR1, which
     /// no file holds (ZLAQR2 follows ZLAQR3 in BO.ComplexEarlyDeflation).
     /// </summary>

@@ -8,7 +8,7 @@ namespace Extreme
     /// <summary>
     /// The complex unblocked QR factorization and the product with its Q (ZGEQR2, ZUNM2R) that
     /// the pivoted QR ZGEQPF (BO.ComplexPivotedQRAndBandLU) calls, in the form of the double complex ones
-    /// (RQ.ComplexReflectors, RQ.ComplexTriangularSolvesAndReflectorProducts).
+    /// (LapackRoutines.ComplexReflectors, LapackRoutines.ComplexTriangularSolvesAndReflectorProducts).
     /// </summary>
     internal partial class BO<A>
     {

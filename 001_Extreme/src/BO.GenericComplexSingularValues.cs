@@ -9,7 +9,7 @@ namespace Extreme
     /// <summary>
     /// The complex singular value driver that GenericLapack calls as BO&lt;T&gt;.Gesdd (ZGESDD), with the
     /// bidiagonal reduction ZGEBRD (ZGEBD2, ZLABRD), ZUNGBR with ZUNGLQ and ZUNGL2, and the product
-    /// ZLARCM, in the form of the double complex ones (RQ.ComplexDrivers, RQ.UnitaryFactors, RQ.ComplexPanelReductions, RQ.ComplexGeneralizedSvdHelpers).
+    /// ZLARCM, in the form of the double complex ones (LapackRoutines.ComplexDrivers, LapackRoutines.UnitaryFactors, LapackRoutines.ComplexPanelReductions, LapackRoutines.ComplexGeneralizedSvdHelpers).
     /// </summary>
     internal partial class BO<A>
     {

@@ -7,7 +7,7 @@ namespace Extreme
 {
     /// <summary>
     /// The complex triangular and band solves that GenericLapack calls as BO&lt;T&gt;.Trtrs,
-    /// Pbtrs and Gbtrs (ZTRTRS, ZPBTRS, ZGBTRS), in the form of the double complex ones (RQ).
+    /// Pbtrs and Gbtrs (ZTRTRS, ZPBTRS, ZGBTRS), in the form of the double complex ones (LapackRoutines).
     /// </summary>
     internal partial class BO<A>
     {

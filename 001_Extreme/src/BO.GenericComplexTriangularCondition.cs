@@ -8,7 +8,7 @@ namespace Extreme
 {
     /// <summary>
     /// The complex triangular condition estimate that GenericLapack calls as BO&lt;T&gt;.Trcon (ZTRCON),
-    /// with the norm ZLANTR, in the form of the double complex ones (RQ.ComplexTriangularSolvesAndReflectorProducts, RQ.ComplexNorms).
+    /// with the norm ZLANTR, in the form of the double complex ones (LapackRoutines.ComplexTriangularSolvesAndReflectorProducts, LapackRoutines.ComplexNorms).
     /// </summary>
     internal partial class BO<A>
     {

@@ -8,7 +8,7 @@ namespace Extreme
     /// <summary>
     /// The real 1-norm estimator DLACN2 and the band condition estimates that GenericLapack calls
     /// as BO&lt;T&gt;.Gbcon and Pbcon (DGBCON, DPBCON), in the form of the double ones
-    /// (RQ.RealAuxiliary, RQ.BandLUAndPivotedQR, RQ.TriangularCholesky).
+    /// (LapackRoutines.RealAuxiliary, LapackRoutines.BandLUAndPivotedQR, LapackRoutines.TriangularCholesky).
     /// </summary>
     internal partial class BO<A>
     {

@@ -9,7 +9,7 @@ namespace Extreme
     /// <summary>
     /// The Hermitian eigenvalue driver that GenericLapack calls as BO&lt;T&gt;.Heevd (ZHEEVD), with the
     /// reduction to tridiagonal form ZHETRD and its panel step ZLATRD, in the form of the double complex
-    /// ones (RQ.HermitianEigenvaluesAndBandCholesky, RQ.HermitianInverseAndTridiagonal, RQ.HermitianTridiagonal).
+    /// ones (LapackRoutines.HermitianEigenvaluesAndBandCholesky, LapackRoutines.HermitianInverseAndTridiagonal, LapackRoutines.HermitianTridiagonal).
     /// </summary>
     internal partial class BO<A>
     {

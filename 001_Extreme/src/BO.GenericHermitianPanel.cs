@@ -8,7 +8,7 @@ namespace Extreme
 {
     /// <summary>
     /// The panel step ZLAHEF of the Hermitian indefinite factorization ZHETRF (BO.ComplexGeneralizedSvdAndHermitianFactorization), in the form
-    /// of the double complex one (RQ.ComplexTriangularProductAndHermitianPanel).
+    /// of the double complex one (LapackRoutines.ComplexTriangularProductAndHermitianPanel).
     /// </summary>
     internal partial class BO<A>
     {

@@ -8,7 +8,7 @@ namespace Extreme
     /// <summary>
     /// The complex Hermitian indefinite solve that GenericLapack calls as BO&lt;T&gt;.Hetrs and
     /// the condition estimate ZHECON (BO.HermitianInverseConditionAndTridiagonal) calls for each step (ZHETRS), in the form of the double
-    /// complex one (RQ.HermitianIndefinite).
+    /// complex one (LapackRoutines.HermitianIndefinite).
     /// </summary>
     internal partial class BO<A>
     {

@@ -7,7 +7,7 @@ namespace Extreme
 {
     /// <summary>
     /// The LU routines that GenericLapack calls as BO&lt;T&gt;.Getrf, Getrs and Getri (DGETF2,
-    /// DGETRF, DGETRS, DGETRI; complex: ZGETF2, ZGETRF, ZGETRS), in the form of RQ's double ones.
+    /// DGETRF, DGETRS, DGETRI; complex: ZGETF2, ZGETRF, ZGETRS), in the form of LapackRoutines' double ones.
     /// Pivots are 1-based.
     /// </summary>
     internal partial class BO<A>

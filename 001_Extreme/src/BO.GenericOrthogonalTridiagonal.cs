@@ -9,7 +9,7 @@ namespace Extreme
     /// <summary>
     /// The product with the orthogonal matrix of the symmetric tridiagonal reduction that DSYEVD
     /// (BO.SymmetricTridiagonalAndEigenvalues) calls: DORMTR, with DORMQL and DORM2L, in the form of the double ones
-    /// (RQ.SymmetricTridiagonal).
+    /// (LapackRoutines.SymmetricTridiagonal).
     /// </summary>
     internal partial class BO<A>
     {

@@ -8,7 +8,7 @@ namespace Extreme
     /// <summary>
     /// The real QR factorization with column pivoting that GenericLapack calls as
     /// BO&lt;T&gt;.Geqp3 (DGEQP3 with its panel steps DLAQP2 and DLAQPS), in the form of the
-    /// double ones (RQ.BidiagonalReductionAndLQ, RQ.PivotedQRAndBidiagonal).
+    /// double ones (LapackRoutines.BidiagonalReductionAndLQ, LapackRoutines.PivotedQRAndBidiagonal).
     /// </summary>
     internal partial class BO<A>
     {

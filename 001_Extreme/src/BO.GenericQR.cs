@@ -7,7 +7,7 @@ namespace Extreme
 {
     /// <summary>
     /// The real QR factorization that GenericLapack calls as BO&lt;T&gt;.Geqrf (DGEQRF), in the
-    /// form of RQ's double one.
+    /// form of LapackRoutines' double one.
     /// </summary>
     internal partial class BO<A>
     {

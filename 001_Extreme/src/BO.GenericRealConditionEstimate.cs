@@ -9,7 +9,7 @@ namespace Extreme
     /// <summary>
     /// The triangular solve with scaling DLATRS and the condition estimates that GenericLapack calls
     /// as BO&lt;T&gt;.Gecon, Trcon and Pocon (DGECON, DTRCON, DPOCON), in the form of the double ones
-    /// (RQ.ReflectorsAndScaledTriangularSolve, RQ.LUAndBidiagonalDivideAndConquer, RQ.TriangularCholesky).
+    /// (LapackRoutines.ReflectorsAndScaledTriangularSolve, LapackRoutines.LUAndBidiagonalDivideAndConquer, LapackRoutines.TriangularCholesky).
     /// </summary>
     internal partial class BO<A>
     {

@@ -9,7 +9,7 @@ namespace Extreme
     /// <summary>
     /// The real eigenvalue driver that GenericLapack calls as BO&lt;T&gt;.Geev (DGEEV), with DGEBAL,
     /// DGEHD2 and DGEHRD, DHSEQR with DLAHQR, DTREVC, DGEBAK and DLANV2, in the form of the double ones
-    /// (RQ.GeneralEigenvaluesAndQR, RQ.HessenbergQR, RQ.SchurEigenvectors, RQ.LUAndBidiagonalDivideAndConquer, RQ.BlockReflectorAndSchur2x2).
+    /// (LapackRoutines.GeneralEigenvaluesAndQR, LapackRoutines.HessenbergQR, LapackRoutines.SchurEigenvectors, LapackRoutines.LUAndBidiagonalDivideAndConquer, LapackRoutines.BlockReflectorAndSchur2x2).
     /// </summary>
     internal partial class BO<A>
     {

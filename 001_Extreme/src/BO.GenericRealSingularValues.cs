@@ -9,8 +9,8 @@ namespace Extreme
     /// <summary>
     /// The real singular value driver that GenericLapack calls as BO&lt;T&gt;.Gesdd (DGESDD), with the
     /// bidiagonal reduction DGEBRD (DGEBD2, DLABRD), DGELQF (DGELQ2), DORGBR and the bidiagonal divide
-    /// and conquer DBDSDC with DLASDA, in the form of the double ones (RQ.SingularValueDriver, RQ.BidiagonalReductionAndLQ,
-    /// RQ.PivotedQRAndBidiagonal, RQ.LUAndBidiagonalDivideAndConquer, RQ.BidiagonalSingularValues).
+    /// and conquer DBDSDC with DLASDA, in the form of the double ones (LapackRoutines.SingularValueDriver, LapackRoutines.BidiagonalReductionAndLQ,
+    /// LapackRoutines.PivotedQRAndBidiagonal, LapackRoutines.LUAndBidiagonalDivideAndConquer, LapackRoutines.BidiagonalSingularValues).
     /// </summary>
     internal partial class BO<A>
     {

@@ -9,8 +9,8 @@ namespace Extreme
     /// <summary>
     /// The rank-one update steps of the divide and conquer tridiagonal eigensolver that the merge
     /// DLAED7 (BO.TridiagonalMergeAndSymmetric2x2) calls: the secular equation (DLAED4, DLAED6), the updated eigenvectors
-    /// (DLAED9) and the deflation DLAED8, in the form of the double ones (RQ.SecularEquation,
-    /// RQ.TridiagonalDivideAndConquer).
+    /// (DLAED9) and the deflation DLAED8, in the form of the double ones (LapackRoutines.SecularEquation,
+    /// LapackRoutines.TridiagonalDivideAndConquer).
     /// </summary>
     internal partial class BO<A>
     {

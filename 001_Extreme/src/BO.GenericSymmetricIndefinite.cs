@@ -7,7 +7,7 @@ namespace Extreme
 {
     /// <summary>
     /// The unblocked step DSYTF2 and the panel step DLASYF of the symmetric indefinite
-    /// factorization DSYTRF (BO.SymmetricIndefiniteDrivers), in the form of the double ones (RQ.SymmetricIndefinite).
+    /// factorization DSYTRF (BO.SymmetricIndefiniteDrivers), in the form of the double ones (LapackRoutines.SymmetricIndefinite).
     /// </summary>
     internal partial class BO<A>
     {

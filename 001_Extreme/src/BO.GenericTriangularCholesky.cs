@@ -8,7 +8,7 @@ namespace Extreme
     /// <summary>
     /// The real triangular and Cholesky routines that GenericLapack calls as BO&lt;T&gt;.Trtrs,
     /// Tbtrs, Potrf, Potrs and Pbtrs (DTRTRS, DTBTRS, DPOTRF with DPOTF2, DPOTRS, DPBTRS), in the
-    /// form of RQ's double ones.
+    /// form of LapackRoutines' double ones.
     /// </summary>
     internal partial class BO<A>
     {

@@ -9,7 +9,7 @@ namespace Extreme
     /// <summary>
     /// The symmetric tridiagonal eigensolvers that the divide and conquer routines (BO.TridiagonalDivideAndConquerAndPanel, BO.ComplexDivideAndConquerAndTriangularInverse)
     /// call: DSTERF, DSTEQR and DSTEDC, with the merge DLAED1 and its update DLAED3, in the form
-    /// of the double ones (RQ.TridiagonalEigenvalues, RQ.TridiagonalDivideAndConquer).
+    /// of the double ones (LapackRoutines.TridiagonalEigenvalues, LapackRoutines.TridiagonalDivideAndConquer).
     /// </summary>
     internal partial class BO<A>
     {

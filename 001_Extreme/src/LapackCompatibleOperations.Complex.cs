@@ -9,7 +9,7 @@ namespace Extreme
     /// Lapack-related functions implemented fully in managed code for complex
     /// floating-point vectors and matrices.
     /// </summary>
-    internal partial class RQ
+    internal partial class LapackRoutines
     {
         /// <summary>
         /// Computes all eigenvalues and, optionally, eigenvectors of a symmetric
@@ -83,7 +83,7 @@ namespace Extreme
             {
                 // .. Determine the number of entries for WORK, RWORK and IWORK
                 // and check if they are large enough.
-                smlsiz = RQ.Z(9, "ZSTEDC", " ", 0, 0, 0, 0);
+                smlsiz = LapackRoutines.Z(9, "ZSTEDC", " ", 0, 0, 0, 0);
                 test = n > 1 && icompz != 0;
                 if (!test)
                 {
@@ -169,21 +169,21 @@ namespace Extreme
             if (icompz == 0)
             {
                 // .. No eigenvectors.
-                RQ.AB(n, d, e, out info);
+                LapackRoutines.AB(n, d, e, out info);
             }
             else if (n <= smlsiz)
             {
                 // .. Small matrix: use the implicit QL or QR method.
-                RQ.V(compz, n, d, e, z, rwork, out info);
+                LapackRoutines.V(compz, n, d, e, z, rwork, out info);
             }
             else if (icompz == 2)
             {
                 // .. Eigenvectors of the tridiagonal matrix itself.
-                RQ.O(Extreme.Mathematics.MatrixTriangle.Both, n, n, 0d, 1d, rwork.AsArray2DFrom(0, n));
+                LapackRoutines.O(Extreme.Mathematics.MatrixTriangle.Both, n, n, 0d, 1d, rwork.AsArray2DFrom(0, n));
                 // The first n*n reals of rwork hold the real eigenvector matrix, and the rest is
                 // handed on as scratch. The remaining length must therefore shrink by ll.
                 ll = n * n;
-                RQ.V('I', n, d, e, rwork.AsArray2DFrom(0, n), rwork.From(ll), lrwork - ll, iwork, liwork, out info);
+                LapackRoutines.V('I', n, d, e, rwork.AsArray2DFrom(0, n), rwork.From(ll), lrwork - ll, iwork, liwork, out info);
                 for (j = 0; j < n; j++)
                 {
                     column = z.Column(j);
@@ -198,11 +198,11 @@ namespace Extreme
             else
             {
                 // .. Eigenvectors of the original matrix: split into independent blocks.
-                orgnrm = RQ.O(Extreme.Mathematics.MatrixNorm.Maximum, n, d, e);
+                orgnrm = LapackRoutines.O(Extreme.Mathematics.MatrixNorm.Maximum, n, d, e);
                 // A zero matrix already holds its eigenvalues in d, and z is left as given.
                 if (orgnrm != 0d)
                 {
-                    eps = RQ.DLAMCH('E');
+                    eps = LapackRoutines.DLAMCH('E');
                     bool failed = false;
                     start = 0;
                     while (start < n)
@@ -223,13 +223,13 @@ namespace Extreme
                         if (m > smlsiz)
                         {
                             // .. Scale, solve by divide and conquer, and scale back.
-                            orgnrm = RQ.O(Extreme.Mathematics.MatrixNorm.Maximum, m, d.From(start), e.From(start));
+                            orgnrm = LapackRoutines.O(Extreme.Mathematics.MatrixNorm.Maximum, m, d.From(start), e.From(start));
                             // The block's d and e are divided by its largest magnitude so the
                             // solver sees entries of order one. Only d is multiplied back
                             // afterwards.
-                            RQ.O('G', 0, 0, orgnrm, 1d, m, 1, d.AsArray2DFrom(start, m), out info);
-                            RQ.O('G', 0, 0, orgnrm, 1d, m - 1, 1, e.AsArray2DFrom(start, m - 1), out info);
-                            RQ.O(n, m, d.From(start), e.From(start), z.From(0, start), work.AsArray2DFrom(0, n), n, rwork, iwork, out info);
+                            LapackRoutines.O('G', 0, 0, orgnrm, 1d, m, 1, d.AsArray2DFrom(start, m), out info);
+                            LapackRoutines.O('G', 0, 0, orgnrm, 1d, m - 1, 1, e.AsArray2DFrom(start, m - 1), out info);
+                            LapackRoutines.O(n, m, d.From(start), e.From(start), z.From(0, start), work.AsArray2DFrom(0, n), n, rwork, iwork, out info);
                             if (info > 0)
                             {
                                 // A failure code from the block solver is re-encoded relative to
@@ -240,14 +240,14 @@ namespace Extreme
                                 failed = true;
                                 break;
                             }
-                            RQ.O('G', 0, 0, 1d, orgnrm, m, 1, d.AsArray2DFrom(start, m), out info);
+                            LapackRoutines.O('G', 0, 0, 1d, orgnrm, m, 1, d.AsArray2DFrom(start, m), out info);
                         }
                         else
                         {
                             // Small blocks get real eigenvectors in rwork, which are multiplied
                             // into the matching columns of z through work and then copied back.
-                            RQ.V('I', m, d.From(start), e.From(start), rwork.AsArray2DFrom(0, m), rwork.From(m * m), out info);
-                            RQ.O(n, m, z.From(0, start), rwork.AsArray2DFrom(0, m), work.AsArray2DFrom(0, n), rwork.From(m * m));
+                            LapackRoutines.V('I', m, d.From(start), e.From(start), rwork.AsArray2DFrom(0, m), rwork.From(m * m), out info);
+                            LapackRoutines.O(n, m, z.From(0, start), rwork.AsArray2DFrom(0, m), work.AsArray2DFrom(0, n), rwork.From(m * m));
                             ManagedLapack.ZLACPY(Extreme.Mathematics.MatrixTriangle.Both, n, m, work.AsArray2DFrom(0, n), z.From(0, start));
                             if (info > 0)
                             {
@@ -449,14 +449,14 @@ namespace Extreme
             }
 
             // Determine the block size for this environment.
-            nb = RQ.Z(1, "ZTRTRI", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(uplo).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(diag).ToString(), n, -1, -1, -1);
+            nb = LapackRoutines.Z(1, "ZTRTRI", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(uplo).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(diag).ToString(), n, -1, -1, -1);
             // Blocking is used only when 1 < nb < n. Otherwise the unblocked routine handles the
             // whole matrix.
             test = nb > 1 && nb < n;
             if (!test)
             {
                 // .. Use unblocked code
-                RQ.O(uplo, diag, n, a, out info);
+                LapackRoutines.O(uplo, diag, n, a, out info);
             }
             else if (upper)
             {
@@ -475,7 +475,7 @@ namespace Extreme
                         j, jb, -VEC.One, a.From(j, j), a.From(0, j));
 
                     // .. Compute inverse of current diagonal block
-                    RQ.O(Extreme.Mathematics.MatrixTriangle.Upper, diag, jb, a.From(j, j), out info);
+                    LapackRoutines.O(Extreme.Mathematics.MatrixTriangle.Upper, diag, jb, a.From(j, j), out info);
                 }
             }
             else
@@ -495,7 +495,7 @@ namespace Extreme
                             n - j - jb, jb, -VEC.One, a.From(j, j), a.From(j + jb, j));
                     }
                     // .. Compute inverse of current diagonal block
-                    RQ.O(Extreme.Mathematics.MatrixTriangle.Lower, diag, jb, a.From(j, j), out info);
+                    LapackRoutines.O(Extreme.Mathematics.MatrixTriangle.Lower, diag, jb, a.From(j, j), out info);
                 }
             }
         }
@@ -585,11 +585,11 @@ namespace Extreme
                 t22 = t[k + 1, k + 1];
 
                 // .. Determine the transformation to perform the interchange.
-                RQ.O(t[k, k + 1], OP.Subtract(t22, t11), out cs, out sn, out temp);
+                LapackRoutines.O(t[k, k + 1], OP.Subtract(t22, t11), out cs, out sn, out temp);
 
                 // .. Apply transformation to the matrix T.
-                if (k + 3 <= n) RQ.O(n - k - 2, t.RowFrom(k, k + 2), t.RowFrom(k + 1, k + 2), cs, sn);
-                RQ.O(k, t.Column(k), t.Column(k + 1), cs, VEC.Conjugate(sn));
+                if (k + 3 <= n) LapackRoutines.O(n - k - 2, t.RowFrom(k, k + 2), t.RowFrom(k + 1, k + 2), cs, sn);
+                LapackRoutines.O(k, t.Column(k), t.Column(k + 1), cs, VEC.Conjugate(sn));
 
                 // The diagonal entries are exchanged directly instead of through the rotation,
                 // which keeps their values exact.
@@ -599,7 +599,7 @@ namespace Extreme
                 if (wantq)
                 {
                     // .. Accumulate transformation in the matrix Q.
-                    RQ.O(n, q.Column(k), q.Column(k + 1), cs, VEC.Conjugate(sn));
+                    LapackRoutines.O(n, q.Column(k), q.Column(k + 1), cs, VEC.Conjugate(sn));
                 }
             }
         }
@@ -720,10 +720,10 @@ namespace Extreme
             if (n == 0) return;
 
             // .. Set the constants to control overflow.
-            unfl = RQ.DLAMCH('S');
+            unfl = LapackRoutines.DLAMCH('S');
             ovfl = 1d / unfl;
-            RQ.Ignore(ref unfl, ref ovfl);
-            ulp = RQ.DLAMCH('P');
+            LapackRoutines.Ignore(ref unfl, ref ovfl);
+            ulp = LapackRoutines.DLAMCH('P');
             // smlnum grows with n and 1/ulp, so the perturbed pivots stay well above underflow.
             smlnum = unfl * (n / ulp);
 

@@ -250,7 +250,7 @@ namespace Extreme
             {
                 scale = 1.0;
                 ssq = 0.0;
-                RQ.V(n, x, ref scale, ref ssq);
+                LapackRoutines.V(n, x, ref scale, ref ssq);
                 xnorm = scale * Math.Sqrt(ssq);
             }
 

@@ -325,7 +325,7 @@ namespace Extreme.Tests
                 if (i > 0) { h[i, i - 1] = new DoubleComplex(0, 1); h[i - 1, i] = new DoubleComplex(0, -1); }
             }
             var w = new Array1D<DoubleComplex>(n);
-            RQ.O(false, false, n, 1, n, h, w, 1, n, new Array2D<DoubleComplex>(1, 1), new Array1D<DoubleComplex>(10 * n), 10 * n, out int info);
+            LapackRoutines.O(false, false, n, 1, n, h, w, 1, n, new Array2D<DoubleComplex>(1, 1), new Array1D<DoubleComplex>(10 * n), 10 * n, out int info);
             Assert.Equal(0, info);
             var re = new double[n];
             for (int i = 0; i < n; i++) re[i] = w[i].Re;

@@ -24,10 +24,10 @@ namespace Extreme.Tests
             var a = Matrix(new double[,] { { 4, 2, 2 }, { 2, 5, 3 }, { 2, 3, 6 } });
             var b = new Array2D<double>(3, 1);
             b[0, 0] = 14; b[1, 0] = 21; b[2, 0] = 26;
-            RQ.Dpotrf(MatrixTriangle.Lower, 3, a, out int info);
+            LapackRoutines.Dpotrf(MatrixTriangle.Lower, 3, a, out int info);
             Assert.Equal(0, info);
             Assert.Equal(2.0, a[0, 0], 12);
-            RQ.Dpotrs(MatrixTriangle.Lower, 3, 1, a, b, out info);
+            LapackRoutines.Dpotrs(MatrixTriangle.Lower, 3, 1, a, b, out info);
             Assert.Equal(0, info);
             Assert.Equal(1.0, b[0, 0], 12);
             Assert.Equal(2.0, b[1, 0], 12);
@@ -40,7 +40,7 @@ namespace Extreme.Tests
             CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
             // The second leading minor is 1 * 1 - 2 * 2 < 0.
             var a = Matrix(new double[,] { { 1, 2, 0 }, { 2, 1, 0 }, { 0, 0, 1 } });
-            RQ.Dpotrf(MatrixTriangle.Upper, 3, a, out int info);
+            LapackRoutines.Dpotrf(MatrixTriangle.Upper, 3, a, out int info);
             Assert.Equal(2, info);
         }
     }

@@ -13,12 +13,12 @@ namespace Extreme.Tests
             CoreImplementations.LinearAlgebra = new ManagedDoubleLinearAlgebraOperations();
             var x = new ArraySlice<DoubleComplex>(new[] { new DoubleComplex(3, 0), new DoubleComplex(0, 0) });
             var y = new ArraySlice<DoubleComplex>(new[] { new DoubleComplex(0, 0), new DoubleComplex(0, 4) });
-            RQ.O(2, x, y, out double ssmin);
+            LapackRoutines.O(2, x, y, out double ssmin);
             Assert.Equal(3.0, ssmin, 12);
 
             x = new ArraySlice<DoubleComplex>(new[] { new DoubleComplex(1, 1), new DoubleComplex(2, 0) });
             y = new ArraySlice<DoubleComplex>(new[] { new DoubleComplex(2, 2), new DoubleComplex(4, 0) });
-            RQ.O(2, x, y, out ssmin);
+            LapackRoutines.O(2, x, y, out ssmin);
             Assert.Equal(0.0, ssmin, 12);
         }
     
@@ -33,7 +33,7 @@ namespace Extreme.Tests
                 for (int j = 0; j < 3; j++)
                     t[i, j] = tv[i, j];
             var vr = new Array2D<double>(3, 3);
-            RQ.O(MatrixOperationSide.Right, 'A', new Array1D<bool>(3), 3, t, new Array2D<double>(1, 1), vr, 3, out int m,
+            LapackRoutines.O(MatrixOperationSide.Right, 'A', new Array1D<bool>(3), 3, t, new Array2D<double>(1, 1), vr, 3, out int m,
                 new Array1D<double>(9), out int info);
             Assert.Equal(0, info);
             Assert.Equal(3, m);
@@ -67,7 +67,7 @@ namespace Extreme.Tests
             var e = new Array1D<double>((double[])e0.Clone());
             var q = new Array2D<DoubleComplex>(n, n);
             for (int i = 0; i < n; i++) q[i, i] = DoubleComplex.One;
-            RQ.O(n, n, d, e, q, new Array2D<DoubleComplex>(n, n), n, new Array1D<double>(1 + 4 * n + 2 * n * 6 + 3 * n * n),
+            LapackRoutines.O(n, n, d, e, q, new Array2D<DoubleComplex>(n, n), n, new Array1D<double>(1 + 4 * n + 2 * n * 6 + 3 * n * n),
                 new Array1D<int>(6 + 6 * n + 5 * n * 6), out int info);
             Assert.Equal(0, info);
             for (int k = 0; k < n; k++)
@@ -106,9 +106,9 @@ namespace Extreme.Tests
             var work = new Array1D<DoubleComplex>(1);
             var rwork = new Array1D<double>(1);
             var iwork = new Array1D<int>(1);
-            RQ.O('V', MatrixTriangle.Upper, n, a, w, work, -1, rwork, -1, iwork, -1, out int info);
+            LapackRoutines.O('V', MatrixTriangle.Upper, n, a, w, work, -1, rwork, -1, iwork, -1, out int info);
             int lwork = (int)work[0].Re, lrwork = (int)rwork[0], liwork = iwork[0];
-            RQ.O('V', MatrixTriangle.Upper, n, a, w, new Array1D<DoubleComplex>(lwork), lwork, new Array1D<double>(lrwork), lrwork,
+            LapackRoutines.O('V', MatrixTriangle.Upper, n, a, w, new Array1D<DoubleComplex>(lwork), lwork, new Array1D<double>(lrwork), lrwork,
                 new Array1D<int>(liwork), liwork, out info);
             Assert.Equal(0, info);
             for (int k = 0; k < n; k++)
@@ -132,7 +132,7 @@ namespace Extreme.Tests
             for (int i = 0; i < 3; i++)
                 for (int j = 0; j < 3; j++)
                     a[i, j] = h[i, j];
-            RQ.AB(MatrixTriangle.Lower, 3, a, out int info);
+            LapackRoutines.AB(MatrixTriangle.Lower, 3, a, out int info);
             Assert.Equal(0, info);
             for (int i = 0; i < 3; i++)
                 for (int j = 0; j <= i; j++)
@@ -160,7 +160,7 @@ namespace Extreme.Tests
                         a[i, j] = s[i, j];
                 int lwork = 1 + 6 * n + 2 * n * n, liwork = 3 + 5 * n;
                 var w = new Array1D<double>(n);
-                RQ.O('V', uplo, n, a, w, new Array1D<double>(lwork), lwork, new Array1D<int>(liwork), liwork, out int info);
+                LapackRoutines.O('V', uplo, n, a, w, new Array1D<double>(lwork), lwork, new Array1D<int>(liwork), liwork, out int info);
                 Assert.Equal(0, info);
                 for (int k = 0; k < n; k++)
                 {
@@ -188,12 +188,12 @@ namespace Extreme.Tests
                 for (int j = 0; j < 3; j++)
                     a[i, j] = av[i, j];
             var ipiv = new Array1D<int>(3);
-            RQ.V(3, 3, a, ipiv, out int info);
+            LapackRoutines.V(3, 3, a, ipiv, out int info);
             Assert.Equal(0, info);
             Assert.Equal(3, ipiv[0]);
             var b = new Array2D<double>(3, 1);
             b[0, 0] = 6; b[1, 0] = 4; b[2, 0] = -5;
-            RQ.Z(TransposeOperation.None, 3, 1, a, ipiv, b, out info);
+            LapackRoutines.Z(TransposeOperation.None, 3, 1, a, ipiv, b, out info);
             Assert.Equal(0, info);
             Assert.Equal(1.0, b[0, 0], 12);
             Assert.Equal(-2.0, b[1, 0], 12);
@@ -215,7 +215,7 @@ namespace Extreme.Tests
                 var e = new Array1D<double>((double[])e0.Clone());
                 var u = new Array2D<double>(n, n);
                 var vt = new Array2D<double>(n, n);
-                RQ.O(MatrixTriangle.Upper, 'I', n, d, e, u, vt, new Array1D<double>(1), new Array1D<int>(1),
+                LapackRoutines.O(MatrixTriangle.Upper, 'I', n, d, e, u, vt, new Array1D<double>(1), new Array1D<int>(1),
                     new Array1D<double>(3 * n * n + 4 * n), new Array1D<int>(8 * n), out int info);
                 Assert.Equal(0, info);
                 for (int i = 0; i < n; i++)
@@ -247,9 +247,9 @@ namespace Extreme.Tests
             var wi = new Array1D<double>(n);
             var vr = new Array2D<double>(n, n);
             var work = new Array1D<double>(1);
-            RQ.Z('N', 'V', n, a, wr, wi, new Array2D<double>(1, 1), vr, work, -1, out int info);
+            LapackRoutines.Z('N', 'V', n, a, wr, wi, new Array2D<double>(1, 1), vr, work, -1, out int info);
             int lwork = (int)work[0];
-            RQ.Z('N', 'V', n, a, wr, wi, new Array2D<double>(1, 1), vr, new Array1D<double>(lwork), lwork, out info);
+            LapackRoutines.Z('N', 'V', n, a, wr, wi, new Array2D<double>(1, 1), vr, new Array1D<double>(lwork), lwork, out info);
             Assert.Equal(0, info);
             bool complexPair = false;
             for (int k = 0; k < n; k++)
@@ -286,13 +286,13 @@ namespace Extreme.Tests
                 for (int j = 0; j < n; j++)
                     a[i, j] = av[i, j] = System.Math.Cos(i * n + j) + (i == j ? 3 : 0);
             var tau = new Array1D<double>(n);
-            RQ.V(m, n, a, tau, new Array1D<double>(64 * n), 64 * n, out int info);
+            LapackRoutines.V(m, n, a, tau, new Array1D<double>(64 * n), 64 * n, out int info);
             Assert.Equal(0, info);
             var r = new double[n, n];
             for (int i = 0; i < n; i++)
                 for (int j = i; j < n; j++)
                     r[i, j] = a[i, j];
-            RQ.DORGQR(m, n, n, a, tau, new Array1D<double>(64 * n), 64 * n, out info);
+            LapackRoutines.DORGQR(m, n, n, a, tau, new Array1D<double>(64 * n), 64 * n, out info);
             Assert.Equal(0, info);
             for (int i = 0; i < m; i++)
                 for (int j = 0; j < n; j++)
@@ -319,13 +319,13 @@ namespace Extreme.Tests
                 var jpvt = new Array1D<int>(n);
                 var tau = new Array1D<double>(n);
                 var work = new Array1D<double>(1);
-                RQ.O(m, n, a, jpvt, tau, work, -1, out int info);
+                LapackRoutines.O(m, n, a, jpvt, tau, work, -1, out int info);
                 int lwork = (int)work[0];
-                RQ.O(m, n, a, jpvt, tau, new Array1D<double>(lwork), lwork, out info);
+                LapackRoutines.O(m, n, a, jpvt, tau, new Array1D<double>(lwork), lwork, out info);
                 Assert.Equal(0, info);
                 var r = new double[n, n];
                 for (int i = 0; i < n; i++) for (int j = i; j < n; j++) r[i, j] = a[i, j];
-                RQ.DORGQR(m, n, n, a, tau, new Array1D<double>(64 * n), 64 * n, out info);
+                LapackRoutines.DORGQR(m, n, n, a, tau, new Array1D<double>(64 * n), 64 * n, out info);
                 for (int i = 0; i < m; i++)
                     for (int j = 0; j < n; j++)
                     {
@@ -349,10 +349,10 @@ namespace Extreme.Tests
             b[0, 0] = a[0, 0] * x[0] + a[0, 1] * x[1];
             b[1, 0] = a[1, 0] * x[0] + a[1, 1] * x[1];
             var ipiv = new Array1D<int>(2);
-            RQ.ZGETRF(2, 2, a, ipiv, out int info);
+            LapackRoutines.ZGETRF(2, 2, a, ipiv, out int info);
             Assert.Equal(0, info);
             Assert.Equal(2, ipiv[0]);
-            RQ.ZGETRS(TransposeOperation.None, 2, 1, a, ipiv, b, out info);
+            LapackRoutines.ZGETRS(TransposeOperation.None, 2, 1, a, ipiv, b, out info);
             Assert.True(DoubleComplex.Abs(b[0, 0] - x[0]) < 1e-14);
             Assert.True(DoubleComplex.Abs(b[1, 0] - x[1]) < 1e-14);
         }
@@ -380,9 +380,9 @@ namespace Extreme.Tests
                         }
                     }
                     var ipiv = new Array1D<int>(n);
-                    RQ.O(uplo, n, a, ipiv, new Array1D<double>(64 * n), 64 * n, out int info);
+                    LapackRoutines.O(uplo, n, a, ipiv, new Array1D<double>(64 * n), 64 * n, out int info);
                     Assert.Equal(0, info);
-                    RQ.V(uplo, n, 1, a, ipiv, b, out info);
+                    LapackRoutines.V(uplo, n, 1, a, ipiv, b, out info);
                     Assert.Equal(0, info);
                     for (int i = 0; i < n; i++)
                         Assert.Equal(i + 1.0, b[i, 0], 8);
@@ -406,9 +406,9 @@ namespace Extreme.Tests
                         b[i, 0] += a[i, j] * (j + 1);
                     }
                 var ipiv = new Array1D<int>(n);
-                RQ.O(uplo, n, a, ipiv, new Array1D<DoubleComplex>(64 * n), 64 * n, out int info);
+                LapackRoutines.O(uplo, n, a, ipiv, new Array1D<DoubleComplex>(64 * n), 64 * n, out int info);
                 Assert.Equal(0, info);
-                RQ.O(uplo, n, 1, a, ipiv, b, out info);
+                LapackRoutines.O(uplo, n, 1, a, ipiv, b, out info);
                 for (int i = 0; i < n; i++)
                     Assert.True(DoubleComplex.Abs(b[i, 0] - (i + 1)) < 1e-8);
             }
@@ -432,9 +432,9 @@ namespace Extreme.Tests
                 var vt = new Array2D<double>(jobz == 'A' ? n : k, n);
                 var work = new Array1D<double>(1);
                 var iwork = new Array1D<int>(8 * k);
-                RQ.Dgesdd(jobz, m, n, a, s, u, vt, work, -1, iwork, out int info);
+                LapackRoutines.Dgesdd(jobz, m, n, a, s, u, vt, work, -1, iwork, out int info);
                 int lwork = (int)work[0];
-                RQ.Dgesdd(jobz, m, n, a, s, u, vt, new Array1D<double>(lwork), lwork, iwork, out info);
+                LapackRoutines.Dgesdd(jobz, m, n, a, s, u, vt, new Array1D<double>(lwork), lwork, iwork, out info);
                 Assert.Equal(0, info);
                 var uu = jobz == 'O' ? a : u;
                 for (int i = 0; i < m; i++)
@@ -462,9 +462,9 @@ namespace Extreme.Tests
             var vl = new Array2D<DoubleComplex>(n, n);
             var vr = new Array2D<DoubleComplex>(n, n);
             var work = new Array1D<DoubleComplex>(1);
-            RQ.Zgeev('V', 'V', n, a, w, vl, vr, work, -1, new Array1D<double>(2 * n), out int info);
+            LapackRoutines.Zgeev('V', 'V', n, a, w, vl, vr, work, -1, new Array1D<double>(2 * n), out int info);
             int lwork = (int)work[0].Re;
-            RQ.Zgeev('V', 'V', n, a, w, vl, vr, new Array1D<DoubleComplex>(lwork), lwork, new Array1D<double>(2 * n), out info);
+            LapackRoutines.Zgeev('V', 'V', n, a, w, vl, vr, new Array1D<DoubleComplex>(lwork), lwork, new Array1D<double>(2 * n), out info);
             Assert.Equal(0, info);
             for (int k = 0; k < n; k++)
                 for (int i = 0; i < n; i++)
@@ -497,9 +497,9 @@ namespace Extreme.Tests
                 var vt = new Array2D<DoubleComplex>(jobz == 'A' ? n : k, n);
                 var work = new Array1D<DoubleComplex>(1);
                 var rwork = new Array1D<double>(k * System.Math.Max(5 * k + 7, 2 * System.Math.Max(m, n) + 2 * k + 1));
-                RQ.Zgesdd(jobz, m, n, a, s, u, vt, work, -1, rwork, new Array1D<int>(8 * k), out int info);
+                LapackRoutines.Zgesdd(jobz, m, n, a, s, u, vt, work, -1, rwork, new Array1D<int>(8 * k), out int info);
                 int lwork = (int)work[0].Re;
-                RQ.Zgesdd(jobz, m, n, a, s, u, vt, new Array1D<DoubleComplex>(lwork), lwork, rwork, new Array1D<int>(8 * k), out info);
+                LapackRoutines.Zgesdd(jobz, m, n, a, s, u, vt, new Array1D<DoubleComplex>(lwork), lwork, rwork, new Array1D<int>(8 * k), out info);
                 Assert.Equal(0, info);
                 for (int i = 0; i < m; i++)
                     for (int j = 0; j < n; j++)

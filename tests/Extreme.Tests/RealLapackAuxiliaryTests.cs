@@ -12,7 +12,7 @@ namespace Extreme.Tests
             // cto / cfrom = 1e310 overflows, but each entry times it does not.
             var a = new Array2D<double>(2, 2);
             a[0, 0] = 1e-200; a[0, 1] = 2e-200; a[1, 0] = 5.0; a[1, 1] = 3e-200;
-            RQ.O('U', 0, 0, 1e-300, 1e10, 2, 2, a, out int info);
+            LapackRoutines.O('U', 0, 0, 1e-300, 1e10, 2, 2, a, out int info);
             Assert.Equal(0, info);
             Assert.Equal(1e110, a[0, 0], 1e96);
             Assert.Equal(2e110, a[0, 1], 1e96);
@@ -32,7 +32,7 @@ namespace Extreme.Tests
             int kase = 0;
             do
             {
-                RQ.O(2, v, x, isgn, ref est, ref kase, isave);
+                LapackRoutines.O(2, v, x, isgn, ref est, ref kase, isave);
                 if (kase == 0) break;
                 // kase 1: x := A * x, kase 2: x := A' * x.
                 double x0 = x[0], x1 = x[1];

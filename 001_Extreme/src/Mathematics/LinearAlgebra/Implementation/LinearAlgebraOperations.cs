@@ -631,7 +631,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
       if (norm == MatrixNorm.InfinityNorm) 
         work = new Array1D<double>(Math.Max(m, 1));
 
-      return RQ.O(norm, m, n, a, work);
+      return LapackRoutines.O(norm, m, n, a, work);
     }
 
     /// <summary>
@@ -665,7 +665,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
       if (norm == MatrixNorm.InfinityNorm) 
         work = new Array1D<double>(Math.Max(m, 1));
 
-      return RQ.O(norm, storageTriangle, diag, m, n, a, work);
+      return LapackRoutines.O(norm, storageTriangle, diag, m, n, a, work);
     }
 
     /// <summary>
@@ -695,7 +695,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
       if (norm == MatrixNorm.InfinityNorm) 
         work = new Array1D<double>(Math.Max(n, 1));
 
-      return RQ.O(norm, storageTriangle, n, a, work);
+      return LapackRoutines.O(norm, storageTriangle, n, a, work);
     }
 
     /// <summary>
@@ -724,7 +724,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
         work = new Array1D<double>(Math.Max(n, 1));
 
       // Hermitian storage is routed to a different helper from the symmetric case.
-      return RQ.V(norm, storageTriangle, n, a, work);
+      return LapackRoutines.V(norm, storageTriangle, n, a, work);
     }
 
     #endregion // XLAM Generic

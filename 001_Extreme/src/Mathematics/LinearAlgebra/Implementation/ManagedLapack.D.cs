@@ -19,7 +19,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             if (!(coreOperations == null || m * n <= threshold.Limit))
                 coreOperations.LUDecompose(m, n, a, ipiv, out info);
             else
-                RQ.V(m, n, a, ipiv, out info);
+                LapackRoutines.V(m, n, a, ipiv, out info);
         }
 
         public override void LUSolve(
@@ -29,7 +29,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             if (!(coreOperations == null || n * n <= threshold.Limit))
                 coreOperations.LUSolve(trans, n, nrhs, a, ipiv, b, out info);
             else
-                RQ.Z(trans, n, nrhs, a, ipiv, b, out info);
+                LapackRoutines.Z(trans, n, nrhs, a, ipiv, b, out info);
         }
 
         public override void LUInvert(int n, RealMatrix a, IntVector ipiv, out int info)
@@ -40,11 +40,11 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 coreOperations.LUInvert(n, a, ipiv, out info);
             else
             {
-                int nb = RQ.Z(1, "DGETRI", " ", n, -1, -1, -1);
+                int nb = LapackRoutines.Z(1, "DGETRI", " ", n, -1, -1, -1);
                 int lwork = n * nb;
                 RealVector work = new RealVector(lwork);
 
-                RQ.O(n, a, ipiv, work, lwork, out info);
+                LapackRoutines.O(n, a, ipiv, work, lwork, out info);
             }
         }
 
@@ -58,7 +58,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             RealVector work = new RealVector(4 * n);
             IntVector iwork = new IntVector(n);
 
-            RQ.O(norm, n, a, anorm, out rcond, work, iwork, out info);
+            LapackRoutines.O(norm, n, a, anorm, out rcond, work, iwork, out info);
         }
         #endregion
 
@@ -70,12 +70,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 coreOperations.QRDecompose(m, n, a, tau, out info);
             else
             {
-                int nb = RQ.Z(1,
+                int nb = LapackRoutines.Z(1,
                     "DGEQRF", " ", m, n, -1, -1);
                 int lwork = n * nb;
                 RealVector work = new RealVector(lwork);
 
-                RQ.V(m, n, a, tau, work, lwork, out info);
+                LapackRoutines.V(m, n, a, tau, work, lwork, out info);
             }
         }
 
@@ -96,7 +96,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 lwork = 1;
             else
             {
-                int nb = RQ.Z(1,
+                int nb = LapackRoutines.Z(1,
                     "DGEQRF", " ", m, n, -1, -1);
 
                 // The pivoted QR workspace is 2n plus (n + 1) blocks; for example, n = 10 and nb =
@@ -105,7 +105,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             }
             RealVector work = new RealVector(lwork);
 
-            RQ.O(m, n, a, jpvt, tau, work, lwork, out info);
+            LapackRoutines.O(m, n, a, jpvt, tau, work, lwork, out info);
         }
 
         public override void QROrthogonalMultiply(MatrixOperationSide side,
@@ -115,7 +115,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             // delegation.
             Boolean left = side == MatrixOperationSide.Left;
 
-            int nb = Math.Min(64, RQ.Z(1, "DORMQR",
+            int nb = Math.Min(64, LapackRoutines.Z(1, "DORMQR",
                 ToLapackChar(side).ToString() + ToLapackChar(trans).ToString(), m, n, k, -1));
             int nw = left ? n : m;
             nw = Math.Max(1, nw);
@@ -124,7 +124,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             RealVector work = new RealVector(lwork);
 
 
-            RQ.DORMQR(side, trans, m, n, k, a, tau, c, work, lwork, out info);
+            LapackRoutines.DORMQR(side, trans, m, n, k, a, tau, c, work, lwork, out info);
         }
         #endregion
 
@@ -140,7 +140,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 coreOperations.TriangularInvert(storageTriangle, diag, n, a, out info);
             }
             else
-                RQ.V(storageTriangle, diag, n, a, out info);
+                LapackRoutines.V(storageTriangle, diag, n, a, out info);
         }
 
         public override void TriangularSolve(
@@ -153,7 +153,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 coreOperations.TriangularSolve(storageTriangle, trans, diag, n, nrhs, a, b, out info);
             }
             else
-                RQ.Dtrtrs(storageTriangle, trans, diag, n, nrhs, a, b, out info);
+                LapackRoutines.Dtrtrs(storageTriangle, trans, diag, n, nrhs, a, b, out info);
         }
 
         public override void TriangularEstimateCondition(
@@ -170,7 +170,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 RealVector work = new RealVector(3 * n);
                 IntVector iwork = new IntVector(n);
 
-                RQ.Dtrcon(norm, storageTriangle, diag, n, a,
+                LapackRoutines.Dtrcon(norm, storageTriangle, diag, n, a,
                     out rcond, work, iwork, out info);
             }
         }
@@ -190,7 +190,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 RealVector work = new RealVector(3 * n);
                 IntVector iwork = new IntVector(n);
 
-                RQ.Dpocon(storageTriangle, n, a, anorm, out rcond, work, iwork, out info);
+                LapackRoutines.Dpocon(storageTriangle, n, a, anorm, out rcond, work, iwork, out info);
             }
         }
 
@@ -210,7 +210,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             }
             else
             {
-                RQ.Dpotrf(storageTriangle, n, a, out info);
+                LapackRoutines.Dpotrf(storageTriangle, n, a, out info);
             }
         }
 
@@ -222,7 +222,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 coreOperations.CholeskyInvert(storageTriangle, n, a, out info);
             }
             else
-                RQ.Dpotri(storageTriangle, n, a, out info);
+                LapackRoutines.Dpotri(storageTriangle, n, a, out info);
         }
 
         public override void CholeskySolve(
@@ -233,7 +233,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 coreOperations.CholeskySolve(storageTriangle, n, nrhs, a, b, out info);
             }
             else
-                RQ.Dpotrs(storageTriangle, n, nrhs, a, b, out info);
+                LapackRoutines.Dpotrs(storageTriangle, n, nrhs, a, b, out info);
         }
         #endregion
 
@@ -258,11 +258,11 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 int lwork = -1;
                 // Workspace query: lwork -1 returns the optimal length in query[0] without
                 // computing.
-                RQ.Dgesdd(jobz, m, n, a, s, u, vt, query, -1, iwork, out info);
+                LapackRoutines.Dgesdd(jobz, m, n, a, s, u, vt, query, -1, iwork, out info);
                 lwork = (int)query[0];
 
                 query = new RealVector(lwork);
-                RQ.Dgesdd(jobz, m, n, a, s, u, vt, query, lwork, iwork, out info);
+                LapackRoutines.Dgesdd(jobz, m, n, a, s, u, vt, query, lwork, iwork, out info);
             }
         }
         #endregion
@@ -278,7 +278,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 coreOperations.BandLUDecompose(m, n, kl, ku, ab, ipiv, out info);
             }
             else
-            RQ.BB(m, n, kl, ku, ab, ipiv, out info);
+            LapackRoutines.BB(m, n, kl, ku, ab, ipiv, out info);
         }
 
         public override void BandLUSolve(TransposeOperation trans, int n, int kl, int ku,
@@ -289,7 +289,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 coreOperations.BandLUSolve(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
             }
             else
-                RQ.AB(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
+                LapackRoutines.AB(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
         }
 
         public override void BandLUEstimateCondition(MatrixNorm norm, int n, int kl, int ku,
@@ -305,7 +305,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 RealVector work = new RealVector(4 * n);
                 IntVector iwork = new IntVector(n);
 
-                RQ.O(norm, n, kl, ku, ab, ipiv, anorm,
+                LapackRoutines.O(norm, n, kl, ku, ab, ipiv, anorm,
                     out rcond, work, iwork, out info);
             }
         }
@@ -325,7 +325,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                     storageTriangle, trans, diag, n, kd, nrhs, ab, b, out info);
             }
             else
-                RQ.Dtbtrs(storageTriangle, trans, diag, n, kd, nrhs, ab, b, out info);
+                LapackRoutines.Dtbtrs(storageTriangle, trans, diag, n, kd, nrhs, ab, b, out info);
         }
         #endregion
 
@@ -339,7 +339,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 coreOperations.BandCholeskyDecompose(storageTriangle, n, kd, ab, out info);
             }
             else
-                RQ.Dpbtrf(storageTriangle, n, kd, ab, out info);
+                LapackRoutines.Dpbtrf(storageTriangle, n, kd, ab, out info);
         }
 
         public override void BandCholeskySolve(
@@ -350,7 +350,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 coreOperations.BandCholeskySolve(storageTriangle, n, kd, nrhs, ab, b, out info);
             }
             else
-                RQ.Dpbtrs(storageTriangle, n, kd, nrhs, ab, b, out info);
+                LapackRoutines.Dpbtrs(storageTriangle, n, kd, nrhs, ab, b, out info);
         }
 
         public override void BandCholeskyEstimateCondition(
@@ -367,7 +367,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 RealVector work = new RealVector(3 * n);
                 IntVector iwork = new IntVector(n);
 
-                RQ.Dpbcon(storageTriangle, n, kd, ab, aNorm, out rcond, work, iwork, out info);
+                LapackRoutines.Dpbcon(storageTriangle, n, kd, ab, aNorm, out rcond, work, iwork, out info);
             }
         }
         #endregion
@@ -380,18 +380,18 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         public override void SymmetricDecompose(
             MatrixTriangle storageTriangle, int n, RealMatrix a, IntVector ipiv, out int info)
         {
-            int nb = RQ.Z(1, "DSYTRF",
+            int nb = LapackRoutines.Z(1, "DSYTRF",
                 ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1);
             int lwork = n * nb;
             RealVector work = new RealVector(lwork);
 
-            RQ.O(storageTriangle, n, a, ipiv, work, lwork, out info);
+            LapackRoutines.O(storageTriangle, n, a, ipiv, work, lwork, out info);
         }
 
         public override void SymmetricSolve(
             MatrixTriangle storageTriangle, int n, int nrhs, RealMatrix a, IntVector ipiv, RealMatrix b, out int info)
         {
-            RQ.V(storageTriangle, n, nrhs, a, ipiv, b, out info);
+            LapackRoutines.V(storageTriangle, n, nrhs, a, ipiv, b, out info);
         }
 
         public override void SymmetricInvert(
@@ -399,7 +399,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         {
             RealVector work = new RealVector(n);
 
-            RQ.O(storageTriangle, n, a, ipiv, work, out info);
+            LapackRoutines.O(storageTriangle, n, a, ipiv, work, out info);
         }
 
         public override void SymmetricEstimateCondition(
@@ -409,7 +409,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             RealVector work = new RealVector(2 * n);
             IntVector iwork = new IntVector(n);
 
-            RQ.O(storageTriangle, n, a, ipiv, anorm, out rcond, work, iwork, out info);
+            LapackRoutines.O(storageTriangle, n, a, ipiv, anorm, out rcond, work, iwork, out info);
         }
 
         /// <summary>
@@ -435,14 +435,14 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
 
                 // The workspace is raised to hold at least 2n plus the DSYTRD block size needed by
                 // the tridiagonal reduction.
-                lwork = Math.Max(lwork, 2 * n + RQ.Z(1, "DSYTRD",
+                lwork = Math.Max(lwork, 2 * n + LapackRoutines.Z(1, "DSYTRD",
                             ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1));
             }
 
             IntVector iwork = new IntVector(liwork);
             RealVector work = new RealVector(lwork);
 
-            RQ.O(jobz, storageTriangle, n, a, w,
+            LapackRoutines.O(jobz, storageTriangle, n, a, w,
                 work, lwork, iwork, liwork, out info);
         }
         #endregion
@@ -463,12 +463,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 RealVector work = new RealVector(1);
 
                 // Query optimal workspace size
-                RQ.Z(jobvl, jobvr, n, a, wr, wi, vl, vr, work, -1, out info);
+                LapackRoutines.Z(jobvl, jobvr, n, a, wr, wi, vl, vr, work, -1, out info);
 
                 // Extract result
                 int lwork = (int)work[0];
                 work = new RealVector(lwork);
-                RQ.Z(jobvl, jobvr, n, a, wr, wi, vl, vr, work, lwork, out info);
+                LapackRoutines.Z(jobvl, jobvr, n, a, wr, wi, vl, vr, work, lwork, out info);
             }
         }
         #endregion

@@ -296,12 +296,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 
             //     Determine machine dependent parameters to control overflow.
 
-            smlnum = RQ.DLAMCH('S');
+            smlnum = LapackRoutines.DLAMCH('S');
             // bignum is kept as the exact reciprocal of smlnum after each adjustment, so the two
             // thresholds always bracket the same range.
             bignum = 1d / smlnum;
-            RQ.Ignore(ref smlnum, ref bignum);
-            smlnum = smlnum / RQ.DLAMCH('P');
+            LapackRoutines.Ignore(ref smlnum, ref bignum);
+            smlnum = smlnum / LapackRoutines.DLAMCH('P');
             bignum = 1d / smlnum;
             // scale starts at 1 and is only ever multiplied by factors at most 1, or set to 0 on a
             // zero pivot.
@@ -1170,8 +1170,8 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 
             //     General case
 
-            beta = -ManagedLapack.CopySign(RQ.AB(alphr, alphi, xnorm), alphr);
-            safmin = RQ.DLAMCH('S') / RQ.DLAMCH('E');
+            beta = -ManagedLapack.CopySign(LapackRoutines.AB(alphr, alphi, xnorm), alphr);
+            safmin = LapackRoutines.DLAMCH('S') / LapackRoutines.DLAMCH('E');
             rsafmn = 1d / safmin;
 
             knt = 0;
@@ -1193,7 +1193,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                 // over, which restores their accuracy.
                 xnorm = LinearAlgebra.TwoNorm(n - 1, x);
                 alpha = new DoubleComplex(alphr, alphi);
-                beta = -ManagedLapack.CopySign(RQ.AB(alphr, alphi, xnorm), alphr);
+                beta = -ManagedLapack.CopySign(LapackRoutines.AB(alphr, alphi, xnorm), alphr);
             }
             // tau = (beta - alpha) / beta taken componentwise. With beta = -5, alphr = 3 and alphi
             // = 0, tau = 1.6 + 0i.

@@ -45,24 +45,24 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         public override void LUDecompose(
             int m, int n, ComplexMatrix a, IntVector ipiv, out int info)
         {
-            RQ.ZGETRF(m, n, a, ipiv, out info);
+            LapackRoutines.ZGETRF(m, n, a, ipiv, out info);
         }
 
         public override void LUSolve(
             TransposeOperation trans, int n, int nrhs, ComplexMatrix a, IntVector ipiv, ComplexMatrix b, out int info)
         {
-            RQ.ZGETRS(trans, n, nrhs, a, ipiv, b, out info);
+            LapackRoutines.ZGETRS(trans, n, nrhs, a, ipiv, b, out info);
         }
 
         public override void LUInvert(int n, ComplexMatrix a, IntVector ipiv, out int info)
         {
             // Workspace is n times the block size reported for ZGETRI, so blocked inversion has
             // room for nb columns of n entries.
-            int nb = RQ.Z(1, "ZGETRI", " ", n, -1, -1, -1);
+            int nb = LapackRoutines.Z(1, "ZGETRI", " ", n, -1, -1, -1);
             int lwork = n * nb;
             ComplexVector work = new ComplexVector(lwork);
 
-            RQ.ZGETRI(n, a, ipiv, work, lwork, out info);
+            LapackRoutines.ZGETRI(n, a, ipiv, work, lwork, out info);
         }
 
         public override void LUEstimateCondition(
@@ -73,7 +73,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             ComplexVector work = new ComplexVector(2 * n);
             RealVector rwork = new RealVector(2 * n);
 
-            RQ.ZGECON(norm, n, a, anorm, out rcond, work, rwork, out info);
+            LapackRoutines.ZGECON(norm, n, a, anorm, out rcond, work, rwork, out info);
         }
 
         #endregion
@@ -84,11 +84,11 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         {
             // The workspace is sized from the block size for ZGEQRF rather than from a workspace
             // query: n columns times nb.
-            int nb = RQ.Z(1, "ZGEQRF", " ", m, n, -1, -1);
+            int nb = LapackRoutines.Z(1, "ZGEQRF", " ", m, n, -1, -1);
             int lwork = n * nb;
             ComplexVector work = new ComplexVector(lwork);
 
-            RQ.ZGEQRF(m, n, a, tau, work, lwork, out info);
+            LapackRoutines.ZGEQRF(m, n, a, tau, work, lwork, out info);
         }
 
 
@@ -100,14 +100,14 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             int nw = (side == MatrixOperationSide.Left) ? n : m;
             // The block size is capped at 64 and the side and transpose characters are passed as
             // the option string.
-            int nb = Math.Min(64, RQ.Z(1, "ZUNMQR",
+            int nb = Math.Min(64, LapackRoutines.Z(1, "ZUNMQR",
                 ToLapackChar(side).ToString() + ToLapackChar(trans).ToString(), m, n, k, -1));
             // nw is raised to at least 1 so an empty C still gets a nonempty workspace; for
             // example, with n = 0 on the left and nb = 32, lwork is 32.
             int lwork = Math.Max(1, nw) * nb;
             ComplexVector work = new ComplexVector(lwork);
 
-            RQ.O(side, trans, m, n, k, a, tau, c, work, lwork, out info);
+            LapackRoutines.O(side, trans, m, n, k, a, tau, c, work, lwork, out info);
         }
         #endregion
 
@@ -117,13 +117,13 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             MatrixTriangle storageTriangle, TransposeOperation trans,
             MatrixDiagonal diag, int n, int nrhs, ComplexMatrix a, ComplexMatrix b, out int info)
         {
-            RQ.O(storageTriangle, trans, diag, n, nrhs, a, b, out info);
+            LapackRoutines.O(storageTriangle, trans, diag, n, nrhs, a, b, out info);
         }
 
         public override void TriangularInvert(
             MatrixTriangle storageTriangle, MatrixDiagonal diag, int n, ComplexMatrix a, out int info)
         {
-            RQ.V(storageTriangle, diag, n, a, out info);
+            LapackRoutines.V(storageTriangle, diag, n, a, out info);
         }
 
         public override void TriangularEstimateCondition(
@@ -133,7 +133,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             ComplexVector work = new ComplexVector(2 * n);
             RealVector rwork = new RealVector(n);
 
-            RQ.O(norm, storageTriangle, diag, n, a, out rcond, work, rwork, out info);
+            LapackRoutines.O(norm, storageTriangle, diag, n, a, out rcond, work, rwork, out info);
         }
         #endregion
 
@@ -142,18 +142,18 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         public override void CholeskyDecompose(
             MatrixTriangle storageTriangle, int n, ComplexMatrix a, out int info)
         {
-            RQ.AB(storageTriangle, n, a, out info);
+            LapackRoutines.AB(storageTriangle, n, a, out info);
         }
 
         public override void CholeskyInvert(MatrixTriangle storageTriangle, int n, ComplexMatrix a, out int info)
         {
-            RQ.BB(storageTriangle, n, a, out info);
+            LapackRoutines.BB(storageTriangle, n, a, out info);
         }
 
         public override void CholeskySolve(
             MatrixTriangle storageTriangle, int n, int nrhs, ComplexMatrix a, ComplexMatrix b, out int info)
         {
-            RQ.O(storageTriangle, n, nrhs, a, b, out info);
+            LapackRoutines.O(storageTriangle, n, nrhs, a, b, out info);
         }
 
         public override void CholeskyEstimateCondition(
@@ -162,7 +162,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             ComplexVector work = new ComplexVector(2 * n);
             RealVector rwork = new RealVector(n);
 
-            RQ.O(storageTriangle, n, a, aNorm, out rcond, work, rwork, out info);
+            LapackRoutines.O(storageTriangle, n, a, aNorm, out rcond, work, rwork, out info);
         }
         #endregion
 
@@ -173,18 +173,18 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         {
             // The block size for the Hermitian factorization depends on which triangle is stored,
             // so that character is passed as the option string.
-            int nb = RQ.Z(1, "ZHETRF",
+            int nb = LapackRoutines.Z(1, "ZHETRF",
                 ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1);
             int lwork = n * nb;
             ComplexVector work = new ComplexVector(lwork);
 
-            RQ.O(storageTriangle, n, a, ipiv, work, lwork, out info);
+            LapackRoutines.O(storageTriangle, n, a, ipiv, work, lwork, out info);
         }
 
         public override void HermitianSolve(
             MatrixTriangle storageTriangle, int n, int nrhs, ComplexMatrix a, IntVector ipiv, ComplexMatrix b, out int info)
         {
-            RQ.O(storageTriangle, n, nrhs, a, ipiv, b, out info);
+            LapackRoutines.O(storageTriangle, n, nrhs, a, ipiv, b, out info);
         }
 
         public override void HermitianInvert(MatrixTriangle storageTriangle, int n, ComplexMatrix a, IntVector ipiv, out int info)
@@ -193,7 +193,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             // argument.
             ComplexVector work = new ComplexVector(n);
 
-            RQ.O(storageTriangle, n, a, ipiv, work, out info);
+            LapackRoutines.O(storageTriangle, n, a, ipiv, work, out info);
         }
 
         public override void HermitianEstimateCondition(
@@ -201,7 +201,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         {
             ComplexVector work = new ComplexVector(2 * n);
 
-            RQ.O(storageTriangle, n, a, ipiv, anorm, out rcond, work, out info);
+            LapackRoutines.O(storageTriangle, n, a, ipiv, anorm, out rcond, work, out info);
         }
         #endregion
 
@@ -225,7 +225,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             int lwork = -1;
             // Passing lwork -1 makes the routine write the optimal workspace length into query[0]
             // and do no factorization.
-            RQ.Zgesdd(jobz, m, n, a, s, u, vt, query, -1, rwork, iwork, out info);
+            LapackRoutines.Zgesdd(jobz, m, n, a, s, u, vt, query, -1, rwork, iwork, out info);
             // The optimal length comes back as a complex number and is read through its conversion
             // to double.
             lwork = (int)(double)query[0];
@@ -233,7 +233,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             // The second call must use the same rwork and iwork as the query, because the query
             // result assumes those sizes.
             query = new ComplexVector(lwork);
-            RQ.Zgesdd(jobz, m, n, a, s, u, vt, query, lwork, rwork, iwork, out info);
+            LapackRoutines.Zgesdd(jobz, m, n, a, s, u, vt, query, lwork, rwork, iwork, out info);
         }
         #endregion
 
@@ -251,7 +251,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             IntVector iwork = new IntVector(1);
 
             // Query optimal workspace size
-            RQ.O(jobz, storageTriangle, n, a,
+            LapackRoutines.O(jobz, storageTriangle, n, a,
                 w, work, -1, rwork, -1, iwork, -1, out info);
 
             // Extract result
@@ -263,7 +263,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             rwork = new RealVector(lrwork);
             int liwork = iwork[0];
             iwork = new IntVector(liwork);
-            RQ.O(jobz, storageTriangle, n, a, w, work, lwork, rwork, lrwork,
+            LapackRoutines.O(jobz, storageTriangle, n, a, w, work, lwork, rwork, lrwork,
                 iwork, liwork, out info);
         }
 
@@ -278,12 +278,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             RealVector rwork = new RealVector(2 * n);
 
             // Query optimal workspace size
-            RQ.Zgeev(jobvl, jobvr, n, a, w, vl, vr, work, -1, rwork, out info);
+            LapackRoutines.Zgeev(jobvl, jobvr, n, a, w, vl, vr, work, -1, rwork, out info);
 
             // Extract result
             int lwork = (int)work[0].Re;
             work = new ComplexVector(lwork);
-            RQ.Zgeev(jobvl, jobvr, n, a, w, vl, vr, work, lwork, rwork, out info);
+            LapackRoutines.Zgeev(jobvl, jobvr, n, a, w, vl, vr, work, lwork, rwork, out info);
         }
         #endregion
 
@@ -292,13 +292,13 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         public override void BandLUDecompose(
             int m, int n, int kl, int ku, ComplexMatrix ab, IntVector ipiv, out int info)
         {
-            RQ.ZGBTRF(m, n, kl, ku, ab, ipiv, out info);
+            LapackRoutines.ZGBTRF(m, n, kl, ku, ab, ipiv, out info);
         }
 
         public override void BandLUSolve(TransposeOperation trans,
             int n, int kl, int ku, int nrhs, ComplexMatrix ab, IntVector ipiv, ComplexMatrix b, out int info)
         {
-            RQ.ZGBTRS(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
+            LapackRoutines.ZGBTRS(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
         }
 
         public override void BandLUEstimateCondition(MatrixNorm norm,
@@ -307,7 +307,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             ComplexVector work = new ComplexVector(2 * n);
             RealVector rwork = new RealVector(n);
 
-            RQ.ZGBCON(norm, n, kl, ku, ab, ipiv, anorm, out rcond,
+            LapackRoutines.ZGBCON(norm, n, kl, ku, ab, ipiv, anorm, out rcond,
                 work, rwork, out info);
         }
         #endregion
@@ -317,13 +317,13 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         public override void BandCholeskyDecompose(MatrixTriangle storageTriangle,
             int n, int kd, ComplexMatrix ab, out int info)
         {
-            RQ.Z(storageTriangle, n, kd, ab, out info);
+            LapackRoutines.Z(storageTriangle, n, kd, ab, out info);
         }
 
         public override void BandCholeskySolve(
             MatrixTriangle storageTriangle, int n, int kd, int nrhs, ComplexMatrix ab, ComplexMatrix b, out int info)
         {
-            RQ.O(storageTriangle, n, kd, nrhs, ab, b, out info);
+            LapackRoutines.O(storageTriangle, n, kd, nrhs, ab, b, out info);
         }
 
         public override void BandCholeskyEstimateCondition(MatrixTriangle storageTriangle,
@@ -332,7 +332,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             ComplexVector work = new ComplexVector(2 * n);
             RealVector rwork = new RealVector(n);
 
-            RQ.O(storageTriangle, n, kd, ab, anorm, out rcond, work, rwork, out info);
+            LapackRoutines.O(storageTriangle, n, kd, ab, anorm, out rcond, work, rwork, out info);
         }
         #endregion
 

@@ -343,7 +343,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 		) {
 			if (triangle == MatrixTriangle.Upper) {
 				if (alpha == 0) {
-					RQ.O(triangle, m, n, 0, 0, a);
+					LapackRoutines.O(triangle, m, n, 0, 0, a);
 				} else if (alpha != 1) {
 					for (Int32 j = 0; j < n; j++) {
 						CoreImplementations.LinearAlgebra.MultiplyInPlace(j + 1, alpha, a.Column(j));
@@ -351,7 +351,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 				}
 			} else {
 				if (alpha == 0) {
-					RQ.O(triangle, m, n, 0, 0, a);
+					LapackRoutines.O(triangle, m, n, 0, 0, a);
 				} else if (alpha != 1) {
 					for (Int32 j = 0; j < n; j++) {
 						CoreImplementations.LinearAlgebra.MultiplyInPlace(n - j, alpha, a.ColumnFrom(j, j));

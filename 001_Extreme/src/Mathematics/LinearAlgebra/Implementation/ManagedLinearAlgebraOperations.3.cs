@@ -292,7 +292,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
 
         public override void Copy(MatrixTriangle storageTriangle, int m, int n, Array2D<double> a, Array2D<double> b)
         {
-            RQ.V(storageTriangle, m, n, a, b);
+            LapackRoutines.V(storageTriangle, m, n, a, b);
         }
         #endregion
 
@@ -300,7 +300,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
 
         /// <summary>
         /// Only the infinity norm gets a workspace, sized to at least one row sum per row. The
-        /// other norms pass a null work array to RQ.O.
+        /// other norms pass a null work array to LapackRoutines.O.
         /// </summary>
         public override double FullMatrixNorm(MatrixNorm norm, int m, int n, Array2D<double> a)
         {
@@ -308,7 +308,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             if (norm == MatrixNorm.InfinityNorm)
                 work = new Array1D<double>(Math.Max(m, 1));
 
-            return RQ.O(norm, m, n, a, work);
+            return LapackRoutines.O(norm, m, n, a, work);
         }
         #endregion
 
@@ -320,7 +320,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             if (norm == MatrixNorm.InfinityNorm)
                 work = new Array1D<double>(Math.Max(m, 1));
 
-            return RQ.O(norm, storageTriangle,
+            return LapackRoutines.O(norm, storageTriangle,
                 diag, m, n, a, work);
         }
         #endregion
@@ -338,7 +338,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 norm == MatrixNorm.OneNorm)
                 work = new Array1D<double>(Math.Max(n, 1));
 
-            return RQ.O(norm, storageTriangle, n, a, work);
+            return LapackRoutines.O(norm, storageTriangle, n, a, work);
         }
 
         /// <summary>
