@@ -4,7 +4,7 @@ using Extreme.Mathematics;
 #region AuxiliaryRoutines
 #region DLARF.f
 
-namespace Extreme { internal partial class BO<A> {
+namespace Extreme { internal partial class GenericLapackRoutines<A> {
     /// <summary>
     /// Applies H = I - tau*v*v' to c, from the left (H*C, v of length m) or from the right (C*H, v
     /// of length n); work must hold at least lastc entries.
@@ -77,7 +77,7 @@ namespace Extreme { internal partial class BO<A> {
 #endregion
 #region DLAPY2.f
 
-namespace Extreme { internal partial class BO<A> {
+namespace Extreme { internal partial class GenericLapackRoutines<A> {
     /// <summary>
     /// Returns sqrt(x*x + y*y) by scaling with the larger magnitude, so squaring never overflows;
     /// for example x = 3e200 and y = 4e200 give w*sqrt(1 + 0.5625) = 5e200.
@@ -102,7 +102,7 @@ namespace Extreme { internal partial class BO<A> {
 #endregion
 #region DLARFG.f
 
-namespace Extreme { internal partial class BO<A> {
+namespace Extreme { internal partial class GenericLapackRoutines<A> {
     public static void O (
             int n,
             ref A alpha,
@@ -128,7 +128,7 @@ namespace Extreme { internal partial class BO<A> {
                 // beta takes the sign opposite to alpha so that beta - alpha never cancels; |beta|
                 // is the hypotenuse of alpha and the tail norm.
                 beta = (Extreme.Mathematics.Operations<A>.Negate.Invoke(Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.CopySign(doa(alpha, xnorm), alpha)));
-                safmin = Extreme.Mathematics.Operations<A>.Divide.Invoke (BO<A>.DLAMCH('S'), BO<A>.DLAMCH('E'));
+                safmin = Extreme.Mathematics.Operations<A>.Divide.Invoke (GenericLapackRoutines<A>.DLAMCH('S'), GenericLapackRoutines<A>.DLAMCH('E'));
                 knt = 0;
                 // If |beta| is below safmin, 1/(alpha - beta) and tau can lose accuracy, so x,
                 // alpha and beta are scaled up by 1/safmin until beta is no longer tiny.
@@ -170,7 +170,7 @@ namespace Extreme { internal partial class BO<A> {
 #endregion
 #region DLACPY.f
 
-namespace Extreme { internal partial class BO<A> {
+namespace Extreme { internal partial class GenericLapackRoutines<A> {
     /// <summary>
     /// Copies the upper triangle, the lower triangle or, for any other uplo, all of the leading m
     /// by n part of a into b; entries outside the chosen part are left untouched.
@@ -228,7 +228,7 @@ namespace Extreme { internal partial class BO<A> {
 #endregion
 #region DLAHR2.f
 
-namespace Extreme { internal partial class BO<A> {
+namespace Extreme { internal partial class GenericLapackRoutines<A> {
     /// <summary>
     /// Reduces the nb columns after column k so that the entries below row k+1 become zero,
     /// returning the reflectors in a and tau, the nb by nb upper triangular T, and Y = A*V*T, for

@@ -4,10 +4,10 @@ using Extreme.Mathematics;
 namespace Extreme
 {
     /// <summary>
-    /// The double routines call the generic auxiliary routines of BO by their overloads, so LapackRoutines
-    /// derives from BO&lt;double&gt;.
+    /// The double routines call the generic auxiliary routines of GenericLapackRoutines by their overloads, so LapackRoutines
+    /// derives from GenericLapackRoutines&lt;double&gt;.
     /// </summary>
-    internal partial class LapackRoutines : BO<double>
+    internal partial class LapackRoutines : GenericLapackRoutines<double>
     {
         /// <summary>
         /// Delegates to Cabs1, each created on first use by the routine that reads it.

@@ -9,7 +9,7 @@ namespace Extreme
     /// The bidiagonal singular value decomposition that DBDSDC calls: the implicit QR DBDSQR,
     /// the divide and conquer DLASD0 (explicit vectors) and DLASDA (compact form) with their
     /// merges DLASD1/DLASD2/DLASD3 and DLASD6/DLASD7/DLASD8, the secular equation DLASD4/DLASD5,
-    /// and DLASDQ and DLASDT. DLASDQ, DLASDT, DLASD0 and DLASD6-8 are BO's generic forms for
+    /// and DLASDQ and DLASDT. DLASDQ, DLASDT, DLASD0 and DLASD6-8 are GenericLapackRoutines' generic forms for
     /// double. Singular values alone are also found by the QR iteration of DBDSQR.
     /// </summary>
     internal partial class LapackRoutines

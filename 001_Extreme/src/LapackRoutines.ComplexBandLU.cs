@@ -229,7 +229,7 @@ namespace Extreme
                         //
                         j2 = Math.Min(ju - j, kv + 1) - jb;
                         j3 = Math.Max(0, ju - j - kv - 1);
-                        BO<DoubleComplex>.O(j2, ab.From(kv - jb + 1, j + jb, ldab - 1), 1, jb, ipiv.From(j), 1);
+                        GenericLapackRoutines<DoubleComplex>.O(j2, ab.From(kv - jb + 1, j + jb, ldab - 1), 1, jb, ipiv.From(j), 1);
                         //
                         //              Adjust the pivot indices
                         //

@@ -88,10 +88,10 @@ namespace Extreme
                 if (info == 0 && iinfo > 0) info = iinfo + j;
                 for (int i = j; i < Math.Min(m, j + jb); i++)
                     ipiv[i] = j + ipiv[i];
-                BO<DoubleComplex>.O(j, a, j + 1, j + jb, ipiv, 1);
+                GenericLapackRoutines<DoubleComplex>.O(j, a, j + 1, j + jb, ipiv, 1);
                 if (j + jb < n)
                 {
-                    BO<DoubleComplex>.O(n - j - jb, a.From(0, j + jb), j + 1, j + jb, ipiv, 1);
+                    GenericLapackRoutines<DoubleComplex>.O(n - j - jb, a.From(0, j + jb), j + 1, j + jb, ipiv, 1);
                     ops.TriangularSolveInPlace(MatrixOperationSide.Left, MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.UnitDiagonal, jb, n - j - jb, DoubleComplex.One, a.From(j, j), a.From(j, j + jb));
                     if (j + jb < m)
                         ops.MultiplyAndAddInPlace(TransposeOperation.None, TransposeOperation.None, m - j - jb, n - j - jb, jb, -DoubleComplex.One, a.From(j + jb, j), a.From(j, j + jb), DoubleComplex.One, a.From(j + jb, j + jb));
@@ -121,7 +121,7 @@ namespace Extreme
             if (n == 0 || nrhs == 0) return;
             if (notran)
             {
-                BO<DoubleComplex>.O(nrhs, b, 1, n, ipiv, 1);
+                GenericLapackRoutines<DoubleComplex>.O(nrhs, b, 1, n, ipiv, 1);
                 ops.TriangularSolveInPlace(MatrixOperationSide.Left, MatrixTriangle.Lower, TransposeOperation.None, MatrixDiagonal.UnitDiagonal, n, nrhs, DoubleComplex.One, a, b);
                 ops.TriangularSolveInPlace(MatrixOperationSide.Left, MatrixTriangle.Upper, TransposeOperation.None, MatrixDiagonal.NonUnitDiagonal, n, nrhs, DoubleComplex.One, a, b);
             }
@@ -129,7 +129,7 @@ namespace Extreme
             {
                 ops.TriangularSolveInPlace(MatrixOperationSide.Left, MatrixTriangle.Upper, trans, MatrixDiagonal.NonUnitDiagonal, n, nrhs, DoubleComplex.One, a, b);
                 ops.TriangularSolveInPlace(MatrixOperationSide.Left, MatrixTriangle.Lower, trans, MatrixDiagonal.UnitDiagonal, n, nrhs, DoubleComplex.One, a, b);
-                BO<DoubleComplex>.O(nrhs, b, 1, n, ipiv, -1);
+                GenericLapackRoutines<DoubleComplex>.O(nrhs, b, 1, n, ipiv, -1);
             }
         }
         /// <summary>

@@ -7,13 +7,13 @@ namespace Extreme
 {
     /// <summary>
     /// The multishift QR sweep ZLAQR5, with ZLAQR1, for the double complex Schur factorization
-    /// ZLAQR0 (LapackRoutines.cs); no file holds it. It is the generic one of BO.GenericComplexHessenberg on
+    /// ZLAQR0 (LapackRoutines.cs); no file holds it. It is the generic one of GenericLapackRoutines.ComplexHessenberg on
     /// DoubleComplex.
     /// </summary>
     internal partial class LapackRoutines
     {
         /// <summary>
-        /// ZLAQR1 for DoubleComplex (BO has the generic one): a multiple of the first column of (H - s1 I)(H - s2 I) for the leading 2 by 2
+        /// ZLAQR1 for DoubleComplex (GenericLapackRoutines has the generic one): a multiple of the first column of (H - s1 I)(H - s2 I) for the leading 2 by 2
         /// or 3 by 3 block of h (n = 2 or 3), scaled to avoid overflow; the start of a bulge.
         /// </summary>
         public static void ZLAQR1(int n, Array2D<DoubleComplex> h, DoubleComplex s1, DoubleComplex s2, ArraySlice<DoubleComplex> v)
@@ -55,7 +55,7 @@ namespace Extreme
         }
 
         /// <summary>
-        /// ZLAQR5 for DoubleComplex, which the double ZLAQR0 (LapackRoutines.cs) calls (BO has the generic one): one multishift QR sweep over rows and columns ktop..kbot (one-based) of the
+        /// ZLAQR5 for DoubleComplex, which the double ZLAQR0 (LapackRoutines.cs) calls (GenericLapackRoutines has the generic one): one multishift QR sweep over rows and columns ktop..kbot (one-based) of the
         /// Hessenberg matrix h with the nshfts shifts s, as a chain of 3 by 3 bulges (a 2 by 2 one
         /// at the bottom when needed) chased down the diagonal. With wantt the full Schur form is
         /// updated, with wantz the rows iloz..ihiz of z. kacc22 1 or 2 accumulates the reflections

@@ -5,7 +5,7 @@ using Extreme.Mathematics;
 namespace Extreme
 {
     /// <summary>
-    /// The real singular value decomposition driver DGESDD, with DORGBR and (BO's generic forms
+    /// The real singular value decomposition driver DGESDD, with DORGBR and (GenericLapackRoutines' generic forms
     /// for double) DORGL2 and DORGLQ.
     /// </summary>
     internal partial class LapackRoutines

@@ -6,7 +6,7 @@ using Extreme.Mathematics.LinearAlgebra.Implementation;
 namespace Extreme
 {
     /// <summary>
-    /// The symmetric indefinite factorization DSYTRF (BO's generic form for double) with its
+    /// The symmetric indefinite factorization DSYTRF (GenericLapackRoutines' generic form for double) with its
     /// unblocked step DSYTF2 and its panel step DLASYF.
     /// </summary>
     internal partial class LapackRoutines

@@ -7,7 +7,7 @@ namespace Extreme
 {
     /// <summary>
     /// Double forms of what the symmetric routines (DSYTRD, DSYEVD, DSYCON, the managed
-    /// decompositions) call: DLATRD and DSYTRS from BO's generic ones, the multiply by the Q of
+    /// decompositions) call: DLATRD and DSYTRS from GenericLapackRoutines' generic ones, the multiply by the Q of
     /// the tridiagonal reduction (DORMTR, DORMQL, DORM2L), and DLARFT, DTRTI2 and DTRTRI, so that
     /// the double routines use the double BLAS.
     /// </summary>

@@ -5,8 +5,8 @@ using Extreme.Mathematics;
 namespace Extreme
 {
     /// <summary>
-    /// Double forms of BO's tridiagonal auxiliaries (DLANST, DLASRT, DLAE2, DLAEV2) and the
-    /// complex ZLASET, which the LapackRoutines ports call while BO&lt;double&gt; waits for BO.MachineConstantsAndGeneralizedSvd.
+    /// Double forms of GenericLapackRoutines' tridiagonal auxiliaries (DLANST, DLASRT, DLAE2, DLAEV2) and the
+    /// complex ZLASET, which the LapackRoutines ports call while GenericLapackRoutines&lt;double&gt; waits for GenericLapackRoutines.MachineConstantsAndGeneralizedSvd.
     /// </summary>
     internal partial class LapackRoutines
     {

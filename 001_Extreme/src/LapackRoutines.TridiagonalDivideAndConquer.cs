@@ -7,7 +7,7 @@ namespace Extreme
 {
     /// <summary>
     /// The real divide and conquer for symmetric tridiagonal eigenproblems: DSTEDC and, from
-    /// BO's generic forms, DLAED0, DLAED2 and DLAED7, with DLAED1, DLAED3 and DLAED8.
+    /// GenericLapackRoutines' generic forms, DLAED0, DLAED2 and DLAED7, with DLAED1, DLAED3 and DLAED8.
     /// </summary>
     internal partial class LapackRoutines
     {

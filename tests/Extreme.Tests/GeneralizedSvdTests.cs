@@ -20,7 +20,7 @@ namespace Extreme.Tests
             var alpha = new Array1D<double>(2);
             var beta = new Array1D<double>(2);
             var none = new Array2D<double>(1, 1);
-            BO<double>.O('N', 'N', 'N', 2, 2, 2, out int k, out int l, a, b, alpha, beta, none, none, none,
+            GenericLapackRoutines<double>.O('N', 'N', 'N', 2, 2, 2, out int k, out int l, a, b, alpha, beta, none, none, none,
                 new Array1D<double>(10), new Array1D<int>(2), out int info);
             Assert.Equal(0, info);
             Assert.Equal(0, k);

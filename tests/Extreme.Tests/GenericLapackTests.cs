@@ -24,11 +24,11 @@ namespace Extreme.Tests
                 0, I, 3, -I,
                 0, 1, 2, 0 }, 0, 4);
             var ipiv = new Array1D<int>(3);
-            BO<double>.Z(3, 3, 1, 1, ab, ipiv, out int info);
+            GenericLapackRoutines<double>.Z(3, 3, 1, 1, ab, ipiv, out int info);
             Assert.Equal(0, info);
             Assert.Equal(2, ipiv[0]);
             var b = new Array2D<C>(new C[] { 0, new C(3, 3), 3 }, 0, 3);
-            BO<double>.Gbtrs(TransposeOperation.None, 3, 1, 1, 1, ab, ipiv, b, out info);
+            GenericLapackRoutines<double>.Gbtrs(TransposeOperation.None, 3, 1, 1, 1, ab, ipiv, b, out info);
             Assert.Equal(0, info);
             Assert.Equal(1.0, b[0, 0].Re, 12);
             Assert.Equal(0.0, b[0, 0].Im, 12);
@@ -49,8 +49,8 @@ namespace Extreme.Tests
                 0, 0, 4 * I, 0,
                 0, 0, 1, 0 }, 0, 4);
             var ipiv = new Array1D<int>(3);
-            BO<double>.Z(3, 3, 1, 1, ab, ipiv, out int info);
-            BO<double>.O(MatrixNorm.OneNorm, 3, 1, 1, ab, ipiv, 4.0, out double rcond,
+            GenericLapackRoutines<double>.Z(3, 3, 1, 1, ab, ipiv, out int info);
+            GenericLapackRoutines<double>.O(MatrixNorm.OneNorm, 3, 1, 1, ab, ipiv, 4.0, out double rcond,
                 new Array1D<C>(6), new Array1D<double>(3), out info);
             Assert.Equal(0, info);
             Assert.Equal(0.25, rcond, 12);
@@ -65,7 +65,7 @@ namespace Extreme.Tests
             var a = new Array2D<C>(new C[] { 1, 0, I, 2 }, 0, 2);
             var ipiv = new Array1D<int>(new[] { 1, 2 });
             var b = new Array2D<C>(new C[] { new C(3, 2), new C(2, -2) }, 0, 2);
-            BO<double>.Hetrs(MatrixTriangle.Upper, 2, 1, a, ipiv, b, out int info);
+            GenericLapackRoutines<double>.Hetrs(MatrixTriangle.Upper, 2, 1, a, ipiv, b, out int info);
             Assert.Equal(0, info);
             Assert.Equal(1.0, b[0, 0].Re, 12);
             Assert.Equal(0.0, b[0, 0].Im, 12);
@@ -103,11 +103,11 @@ namespace Extreme.Tests
             {
                 var a = new Array2D<double>(new double[] { 0, 1, 2, 1, 0, 3, 2, 3, 0 }, 0, 3);
                 var ipiv = new Array1D<int>(3);
-                BO<double>.O(triangle, 3, a, ipiv, new Array1D<double>(3 * 64), 3 * 64, out int info);
+                GenericLapackRoutines<double>.O(triangle, 3, a, ipiv, new Array1D<double>(3 * 64), 3 * 64, out int info);
                 Assert.Equal(0, info);
                 Assert.True(ipiv[0] < 0 || ipiv[1] < 0 || ipiv[2] < 0);
                 var b = new Array2D<double>(new double[] { 3, 4, 5 }, 0, 3);
-                BO<double>.V(triangle, 3, 1, a, ipiv, b, out info);
+                GenericLapackRoutines<double>.V(triangle, 3, 1, a, ipiv, b, out info);
                 for (int i = 0; i < 3; i++)
                     Assert.Equal(1.0, b[i, 0], 12);
             }
@@ -132,9 +132,9 @@ namespace Extreme.Tests
                         b[i, 0] += a[i, j];
                     }
                 var ipiv = new Array1D<int>(n);
-                BO<double>.O(triangle, n, a, ipiv, new Array1D<double>(n * 64), n * 64, out int info);
+                GenericLapackRoutines<double>.O(triangle, n, a, ipiv, new Array1D<double>(n * 64), n * 64, out int info);
                 Assert.Equal(0, info);
-                BO<double>.V(triangle, n, 1, a, ipiv, b, out info);
+                GenericLapackRoutines<double>.V(triangle, n, 1, a, ipiv, b, out info);
                 for (int i = 0; i < n; i++)
                     Assert.Equal(1.0, b[i, 0], 10);
             }
@@ -149,7 +149,7 @@ namespace Extreme.Tests
             var d = new Array1D<double>(new double[] { 2, 2, 2 });
             var e = new Array1D<double>(new double[] { 1, 1 });
             var z = new Array2D<C>(3, 3);
-            BO<double>.V('I', 3, d, e, z, new Array1D<double>(6), out int info);
+            GenericLapackRoutines<double>.V('I', 3, d, e, z, new Array1D<double>(6), out int info);
             Assert.Equal(0, info);
             Assert.Equal(2 - System.Math.Sqrt(2), d[0], 12);
             Assert.Equal(2.0, d[1], 12);
@@ -173,7 +173,7 @@ namespace Extreme.Tests
             double sum = 0;
             for (int i = 1; i <= 3; i++)
             {
-                BO<double>.O(3, i, d, z, new Array1D<double>(3), 1.0, out double root, out int info);
+                GenericLapackRoutines<double>.O(3, i, d, z, new Array1D<double>(3), 1.0, out double root, out int info);
                 Assert.Equal(0, info);
                 Assert.True(root > i - 1 && root < i);
                 double f = 1.0;
@@ -201,7 +201,7 @@ namespace Extreme.Tests
             }
             var w = new Array1D<double>(n);
             int lwork = 1 + 6 * n + 2 * n * n, liwork = 3 + 5 * n;
-            BO<double>.O('V', MatrixTriangle.Lower, n, a, w, new Array1D<double>(lwork), lwork, new Array1D<int>(liwork), liwork, out int info);
+            GenericLapackRoutines<double>.O('V', MatrixTriangle.Lower, n, a, w, new Array1D<double>(lwork), lwork, new Array1D<int>(liwork), liwork, out int info);
             Assert.Equal(0, info);
             for (int k = 1; k <= n; k++)
                 Assert.Equal(2 + 2 * System.Math.Cos((n + 1 - k) * System.Math.PI / (n + 1)), w[k - 1], 12);
@@ -217,8 +217,8 @@ namespace Extreme.Tests
             // A = diag(2, -4, 1): |A|_1 = 4 and |inv(A)|_1 = 1, so rcond = 1/4.
             var a = new Array2D<double>(new double[] { 2, 0, 0, 0, -4, 0, 0, 0, 1 }, 0, 3);
             var ipiv = new Array1D<int>(3);
-            BO<double>.O(MatrixTriangle.Upper, 3, a, ipiv, new Array1D<double>(3 * 64), 3 * 64, out int info);
-            BO<double>.O(MatrixTriangle.Upper, 3, a, ipiv, 4.0, out double rcond, new Array1D<double>(6), new Array1D<int>(3), out info);
+            GenericLapackRoutines<double>.O(MatrixTriangle.Upper, 3, a, ipiv, new Array1D<double>(3 * 64), 3 * 64, out int info);
+            GenericLapackRoutines<double>.O(MatrixTriangle.Upper, 3, a, ipiv, 4.0, out double rcond, new Array1D<double>(6), new Array1D<int>(3), out info);
             Assert.Equal(0, info);
             Assert.Equal(0.25, rcond, 12);
         }
@@ -243,7 +243,7 @@ namespace Extreme.Tests
                 phase = phase * I;
             }
             int lwork = n * n, lrwork = 3 * n + 2 * n * 5 + 4 * n * n + 1, liwork = 6 * n + 5 * n * 5 + 6;
-            BO<double>.O('V', n, d, e, q, new Array1D<C>(lwork), lwork, new Array1D<double>(lrwork), lrwork,
+            GenericLapackRoutines<double>.O('V', n, d, e, q, new Array1D<C>(lwork), lwork, new Array1D<double>(lrwork), lrwork,
                 new Array1D<int>(liwork), liwork, out int info);
             Assert.Equal(0, info);
             for (int k = 1; k <= n; k++)
@@ -268,7 +268,7 @@ namespace Extreme.Tests
             var u = new Array2D<double>(n, n);
             var vt = new Array2D<double>(n, n);
             for (int i = 0; i < n; i++) u[i, i] = vt[i, i] = 1;
-            BO<double>.V(n, 0, d, e, u, vt, 6, new Array1D<int>(8 * n), new Array1D<double>(3 * n * n + 2 * n), out int info);
+            GenericLapackRoutines<double>.V(n, 0, d, e, u, vt, 6, new Array1D<int>(8 * n), new Array1D<double>(3 * n * n + 2 * n), out int info);
             Assert.Equal(0, info);
             var s = (double[])d.Values.Clone();
             System.Array.Sort(s);
@@ -299,7 +299,7 @@ namespace Extreme.Tests
             }
             var w = new Array1D<C>(n);
             var z = new Array2D<C>(n, n);
-            BO<double>.Z('S', 'I', n, 1, n, h, w, z, new Array1D<C>(10 * n), 10 * n, out int info);
+            GenericLapackRoutines<double>.Z('S', 'I', n, 1, n, h, w, z, new Array1D<C>(10 * n), 10 * n, out int info);
             Assert.Equal(0, info);
             var re = new double[n];
             for (int i = 0; i < n; i++)
@@ -345,7 +345,7 @@ namespace Extreme.Tests
             var alpha = new Array1D<double>(2);
             var beta = new Array1D<double>(2);
             var none = new Array2D<C>(1, 1);
-            BO<double>.O('N', 'N', 'N', 2, 2, 2, out int k, out int l, a, b, alpha, beta, none, none, none,
+            GenericLapackRoutines<double>.O('N', 'N', 'N', 2, 2, 2, out int k, out int l, a, b, alpha, beta, none, none, none,
                 new Array1D<C>(10), new Array1D<double>(4), new Array1D<int>(2), out int info);
             Assert.Equal(0, info);
             Assert.Equal(0, k);
@@ -376,9 +376,9 @@ namespace Extreme.Tests
                         b[i, 0] += value;
                     }
                 var ipiv = new Array1D<int>(n);
-                BO<double>.O(triangle, n, a, ipiv, new Array1D<C>(n * 64), n * 64, out int info);
+                GenericLapackRoutines<double>.O(triangle, n, a, ipiv, new Array1D<C>(n * 64), n * 64, out int info);
                 Assert.Equal(0, info);
-                BO<double>.Hetrs(triangle, n, 1, a, ipiv, b, out info);
+                GenericLapackRoutines<double>.Hetrs(triangle, n, 1, a, ipiv, b, out info);
                 for (int i = 0; i < n; i++)
                 {
                     Assert.Equal(1.0, b[i, 0].Re, 10);

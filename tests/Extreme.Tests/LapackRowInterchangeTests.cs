@@ -22,11 +22,11 @@ namespace Extreme.Tests
             var pivots = new Array1D<int>(new[] { 2, 3, 3 });
 
             var forward = Rows(2);
-            BO<double>.O(2, forward, 1, 3, pivots, 1);
+            GenericLapackRoutines<double>.O(2, forward, 1, 3, pivots, 1);
             Assert.Equal(new double[] { 2, 3, 1 }, forward.Column(0).ToArray(3));
 
             var backward = Rows(2);
-            BO<double>.O(2, backward, 1, 3, pivots, -1);
+            GenericLapackRoutines<double>.O(2, backward, 1, 3, pivots, -1);
             Assert.Equal(new double[] { 3, 1, 2 }, backward.Column(0).ToArray(3));
         }
 
@@ -34,7 +34,7 @@ namespace Extreme.Tests
         public void InterchangesReachEveryColumnPastTheFirstBlockOf32()
         {
             var a = Rows(33);
-            BO<double>.O(33, a, 1, 1, new Array1D<int>(new[] { 3 }), 1);
+            GenericLapackRoutines<double>.O(33, a, 1, 1, new Array1D<int>(new[] { 3 }), 1);
             Assert.Equal(new double[] { 3, 2, 1 }, a.Column(0).ToArray(3));
             Assert.Equal(new double[] { 323, 322, 321 }, a.Column(32).ToArray(3));
         }

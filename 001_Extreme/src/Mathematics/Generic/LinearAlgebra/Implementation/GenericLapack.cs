@@ -40,37 +40,37 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 
 		public override void LUDecompose(int m, int n, Array2D<Complex<T>> a, Array1D<int> ipiv, out int info)
 		{
-			BO<T>.Getrf(m, n, a, ipiv, out info);
+			GenericLapackRoutines<T>.Getrf(m, n, a, ipiv, out info);
 		}
 
 		public override void LUSolve(TransposeOperation trans, int n, int nrhs, Array2D<Complex<T>> a, Array1D<int> ipiv, Array2D<Complex<T>> b, out int info)
 		{
-			BO<T>.Getrs(trans, n, nrhs, a, ipiv, b, out info);
+			GenericLapackRoutines<T>.Getrs(trans, n, nrhs, a, ipiv, b, out info);
 		}
 
 		public override void LUInvert(int n, Array2D<Complex<T>> a, Array1D<int> ipiv, out int info)
 		{
 			// The workspace is sized as n times the block size that Ilaenv suggests for the
 			// routine named in the string.
-			int blockSize = BO<T>.Z(1, "ZGETRI", " ", n, -1, -1, -1);
+			int blockSize = GenericLapackRoutines<T>.Z(1, "ZGETRI", " ", n, -1, -1, -1);
 			int lwork = n * blockSize;
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(lwork);
-			BO<T>.Getri(n, a, ipiv, work, lwork, out info);
+			GenericLapackRoutines<T>.Getri(n, a, ipiv, work, lwork, out info);
 		}
 
 		public override void LUEstimateCondition(MatrixNorm norm, int n, Array2D<Complex<T>> a, T anorm, out T rcond, out int info)
 		{
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(2 * n);
 			Array1D<T> rwork = new Array1D<T>(2 * n);
-			BO<T>.Gecon(norm, n, a, anorm, out rcond, work, rwork, out info);
+			GenericLapackRoutines<T>.Gecon(norm, n, a, anorm, out rcond, work, rwork, out info);
 		}
 
 		public override void QRDecompose(int m, int n, Array2D<Complex<T>> a, Array1D<Complex<T>> tau, out int info)
 		{
-			int blockSize = BO<T>.Z(1, "ZGEQRF", " ", m, n, -1, -1);
+			int blockSize = GenericLapackRoutines<T>.Z(1, "ZGEQRF", " ", m, n, -1, -1);
 			int lwork = n * blockSize;
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(lwork);
-			BO<T>.Geqrf(m, n, a, tau, work, lwork, out info);
+			GenericLapackRoutines<T>.Geqrf(m, n, a, tau, work, lwork, out info);
 		}
 
 		public override void QRUnitaryMultiply(MatrixOperationSide side, TransposeOperation trans, int m, int n, int k, Array2D<Complex<T>> a, Array1D<Complex<T>> tau, Array2D<Complex<T>> c, out int info)
@@ -81,74 +81,74 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			string options = ManagedLapack.ToLapackChar(side).ToString() + ManagedLapack.ToLapackChar(trans).ToString();
 			// The block size is capped at 64. Max(1, order) then keeps the buffer non-empty when
 			// the order is zero.
-			int blockSize = System.Math.Min(64, BO<T>.Z(1, "ZUNMQR", options, m, n, k, -1));
+			int blockSize = System.Math.Min(64, GenericLapackRoutines<T>.Z(1, "ZUNMQR", options, m, n, k, -1));
 			int lwork = System.Math.Max(1, order) * blockSize;
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(lwork);
-			BO<T>.O(side, trans, m, n, k, a, tau, c, work, lwork, out info);
+			GenericLapackRoutines<T>.O(side, trans, m, n, k, a, tau, c, work, lwork, out info);
 		}
 
 		public override void TriangularSolve(MatrixTriangle storageTriangle, TransposeOperation trans, MatrixDiagonal diag, int n, int nrhs, Array2D<Complex<T>> a, Array2D<Complex<T>> b, out int info)
 		{
-			BO<T>.Trtrs(storageTriangle, trans, diag, n, nrhs, a, b, out info);
+			GenericLapackRoutines<T>.Trtrs(storageTriangle, trans, diag, n, nrhs, a, b, out info);
 		}
 
 		public override void TriangularInvert(MatrixTriangle storageTriangle, MatrixDiagonal diag, int n, Array2D<Complex<T>> a, out int info)
 		{
-			BO<T>.V(storageTriangle, diag, n, a, out info);
+			GenericLapackRoutines<T>.V(storageTriangle, diag, n, a, out info);
 		}
 
 		public override void TriangularEstimateCondition(MatrixNorm norm, MatrixTriangle storageTriangle, MatrixDiagonal diag, int n, Array2D<Complex<T>> a, out T rcond, out int info)
 		{
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(2 * n);
 			Array1D<T> rwork = new Array1D<T>(n);
-			BO<T>.Trcon(norm, storageTriangle, diag, n, a, out rcond, work, rwork, out info);
+			GenericLapackRoutines<T>.Trcon(norm, storageTriangle, diag, n, a, out rcond, work, rwork, out info);
 		}
 
 		public override void CholeskyDecompose(MatrixTriangle storageTriangle, int n, Array2D<Complex<T>> a, out int info)
 		{
-			BO<T>.Potrf(storageTriangle, n, a, out info);
+			GenericLapackRoutines<T>.Potrf(storageTriangle, n, a, out info);
 		}
 
 		public override void CholeskyInvert(MatrixTriangle storageTriangle, int n, Array2D<Complex<T>> a, out int info)
 		{
-			BO<T>.Potri(storageTriangle, n, a, out info);
+			GenericLapackRoutines<T>.Potri(storageTriangle, n, a, out info);
 		}
 
 		public override void CholeskySolve(MatrixTriangle storageTriangle, int n, int nrhs, Array2D<Complex<T>> a, Array2D<Complex<T>> b, out int info)
 		{
-			BO<T>.O(storageTriangle, n, nrhs, a, b, out info);
+			GenericLapackRoutines<T>.O(storageTriangle, n, nrhs, a, b, out info);
 		}
 
 		public override void CholeskyEstimateCondition(MatrixTriangle storageTriangle, int n, Array2D<Complex<T>> a, T aNorm, out T rcond, out int info)
 		{
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(2 * n);
 			Array1D<T> rwork = new Array1D<T>(n);
-			BO<T>.Pocon(storageTriangle, n, a, aNorm, out rcond, work, rwork, out info);
+			GenericLapackRoutines<T>.Pocon(storageTriangle, n, a, aNorm, out rcond, work, rwork, out info);
 		}
 
 		public override void HermitianDecompose(MatrixTriangle storageTriangle, int n, Array2D<Complex<T>> a, Array1D<int> ipiv, out int info)
 		{
-			int blockSize = BO<T>.Z(1, "ZHETRF", ManagedLapack.ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1);
+			int blockSize = GenericLapackRoutines<T>.Z(1, "ZHETRF", ManagedLapack.ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1);
 			int lwork = n * blockSize;
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(lwork);
-			BO<T>.O(storageTriangle, n, a, ipiv, work, lwork, out info);
+			GenericLapackRoutines<T>.O(storageTriangle, n, a, ipiv, work, lwork, out info);
 		}
 
 		public override void HermitianSolve(MatrixTriangle storageTriangle, int n, int nrhs, Array2D<Complex<T>> a, Array1D<int> ipiv, Array2D<Complex<T>> b, out int info)
 		{
-			BO<T>.Hetrs(storageTriangle, n, nrhs, a, ipiv, b, out info);
+			GenericLapackRoutines<T>.Hetrs(storageTriangle, n, nrhs, a, ipiv, b, out info);
 		}
 
 		public override void HermitianInvert(MatrixTriangle storageTriangle, int n, Array2D<Complex<T>> a, Array1D<int> ipiv, out int info)
 		{
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(n);
-			BO<T>.O(storageTriangle, n, a, ipiv, work, out info);
+			GenericLapackRoutines<T>.O(storageTriangle, n, a, ipiv, work, out info);
 		}
 
 		public override void HermitianEstimateCondition(MatrixTriangle storageTriangle, int n, Array2D<Complex<T>> a, Array1D<int> ipiv, T anorm, out T rcond, out int info)
 		{
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(2 * n);
-			BO<T>.O(storageTriangle, n, a, ipiv, anorm, out rcond, work, out info);
+			GenericLapackRoutines<T>.O(storageTriangle, n, a, ipiv, anorm, out rcond, work, out info);
 		}
 
 		public override void SingularValueDecompose(char jobz, int m, int n, Array2D<Complex<T>> a, Array1D<T> s, Array2D<Complex<T>> u, Array2D<Complex<T>> vt, out int info)
@@ -165,12 +165,12 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			// Passing -1 as lwork asks Gesdd only for the optimal workspace size, which it returns
 			// in work[0]. The second call does the actual decomposition with a buffer of that
 			// size.
-			BO<T>.Gesdd(jobz, m, n, a, s, u, vt, work, -1, rwork, iwork, out info);
+			GenericLapackRoutines<T>.Gesdd(jobz, m, n, a, s, u, vt, work, -1, rwork, iwork, out info);
 			// The size is read back from the complex element as a whole. The eigenvalue routines
 			// below read it from the real part.
 			int lwork = Operations<Complex<T>>.ToInt32.Invoke(work[0]);
 			work = new Array1D<Complex<T>>(lwork);
-			BO<T>.Gesdd(jobz, m, n, a, s, u, vt, work, lwork, rwork, iwork, out info);
+			GenericLapackRoutines<T>.Gesdd(jobz, m, n, a, s, u, vt, work, lwork, rwork, iwork, out info);
 		}
 
 		public override void HermitianEigenvalueDecompose(char jobz, MatrixTriangle uplo, int n, Array2D<Complex<T>> a, Array1D<T> w, out int info)
@@ -180,14 +180,14 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			Array1D<int> iwork = new Array1D<int>(1);
 			// All three buffers are queried at once by passing -1 for each length. Each optimal
 			// length comes back in element 0 of its own array.
-			BO<T>.Heevd(jobz, uplo, n, a, w, work, -1, rwork, -1, iwork, -1, out info);
+			GenericLapackRoutines<T>.Heevd(jobz, uplo, n, a, w, work, -1, rwork, -1, iwork, -1, out info);
 			int lwork = Operations<T>.ToInt32.Invoke(work[0].Re);
 			work = new Array1D<Complex<T>>(lwork);
 			int lrwork = Operations<T>.ToInt32.Invoke(rwork[0]);
 			rwork = new Array1D<T>(lrwork);
 			int liwork = iwork[0];
 			iwork = new Array1D<int>(liwork);
-			BO<T>.Heevd(jobz, uplo, n, a, w, work, lwork, rwork, lrwork, iwork, liwork, out info);
+			GenericLapackRoutines<T>.Heevd(jobz, uplo, n, a, w, work, lwork, rwork, lrwork, iwork, liwork, out info);
 		}
 
 		public override void EigenvalueDecompose(char jobvl, char jobvr, int n, Array2D<Complex<T>> a, Array1D<Complex<T>> w, Array2D<Complex<T>> vl, Array2D<Complex<T>> vr, out int info)
@@ -196,44 +196,44 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			Array1D<T> rwork = new Array1D<T>(2 * n);
 			// This is a workspace query only. rwork already has its final size of 2n, because only
 			// work is resized after the query.
-			BO<T>.Geev(jobvl, jobvr, n, a, w, vl, vr, work, -1, rwork, out info);
+			GenericLapackRoutines<T>.Geev(jobvl, jobvr, n, a, w, vl, vr, work, -1, rwork, out info);
 			int lwork = Operations<T>.ToInt32.Invoke(work[0].Re);
 			work = new Array1D<Complex<T>>(lwork);
-			BO<T>.Geev(jobvl, jobvr, n, a, w, vl, vr, work, lwork, rwork, out info);
+			GenericLapackRoutines<T>.Geev(jobvl, jobvr, n, a, w, vl, vr, work, lwork, rwork, out info);
 		}
 
 		public override void BandLUDecompose(int m, int n, int kl, int ku, Array2D<Complex<T>> ab, Array1D<int> ipiv, out int info)
 		{
-			BO<T>.Z(m, n, kl, ku, ab, ipiv, out info);
+			GenericLapackRoutines<T>.Z(m, n, kl, ku, ab, ipiv, out info);
 		}
 
 		public override void BandLUSolve(TransposeOperation trans, int n, int kl, int ku, int nrhs, Array2D<Complex<T>> ab, Array1D<int> ipiv, Array2D<Complex<T>> b, out int info)
 		{
-			BO<T>.Gbtrs(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
+			GenericLapackRoutines<T>.Gbtrs(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
 		}
 
 		public override void BandLUEstimateCondition(MatrixNorm norm, int n, int kl, int ku, Array2D<Complex<T>> ab, Array1D<int> ipiv, T anorm, out T rcond, out int info)
 		{
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(2 * n);
 			Array1D<T> rwork = new Array1D<T>(n);
-			BO<T>.O(norm, n, kl, ku, ab, ipiv, anorm, out rcond, work, rwork, out info);
+			GenericLapackRoutines<T>.O(norm, n, kl, ku, ab, ipiv, anorm, out rcond, work, rwork, out info);
 		}
 
 		public override void BandCholeskyDecompose(MatrixTriangle uplo, int n, int kd, Array2D<Complex<T>> ab, out int info)
 		{
-			BO<T>.Pbtrf(uplo, n, kd, ab, out info);
+			GenericLapackRoutines<T>.Pbtrf(uplo, n, kd, ab, out info);
 		}
 
 		public override void BandCholeskySolve(MatrixTriangle uplo, int n, int kd, int nrhs, Array2D<Complex<T>> ab, Array2D<Complex<T>> b, out int info)
 		{
-			BO<T>.Pbtrs(uplo, n, kd, nrhs, ab, b, out info);
+			GenericLapackRoutines<T>.Pbtrs(uplo, n, kd, nrhs, ab, b, out info);
 		}
 
 		public override void BandCholeskyEstimateCondition(MatrixTriangle uplo, int n, int kd, Array2D<Complex<T>> ab, T anorm, out T rcond, out int info)
 		{
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(2 * n);
 			Array1D<T> rwork = new Array1D<T>(n);
-			BO<T>.Pbcon(uplo, n, kd, ab, anorm, out rcond, work, rwork, out info);
+			GenericLapackRoutines<T>.Pbcon(uplo, n, kd, ab, anorm, out rcond, work, rwork, out info);
 		}
 
 		#endregion
@@ -267,7 +267,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)m * n))
 				nativeOperations.LUDecompose(m, n, a, ipiv, out info);
 			else
-				BO<T>.Getrf(m, n, a, ipiv, out info);
+				GenericLapackRoutines<T>.Getrf(m, n, a, ipiv, out info);
 		}
 
 		public override void LUSolve(TransposeOperation trans, int n, int nrhs, Array2D<T> a, Array1D<int> ipiv, Array2D<T> b, out int info)
@@ -275,7 +275,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)n * n))
 				nativeOperations.LUSolve(trans, n, nrhs, a, ipiv, b, out info);
 			else
-				BO<T>.Getrs(trans, n, nrhs, a, ipiv, b, out info);
+				GenericLapackRoutines<T>.Getrs(trans, n, nrhs, a, ipiv, b, out info);
 		}
 
 		public override void LUInvert(int n, Array2D<T> a, Array1D<int> ipiv, out int info)
@@ -287,10 +287,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			}
 			else
 			{
-				int blockSize = BO<T>.Z(1, "DGETRI", " ", n, -1, -1, -1);
+				int blockSize = GenericLapackRoutines<T>.Z(1, "DGETRI", " ", n, -1, -1, -1);
 				int lwork = n * blockSize;
 				Array1D<T> work = new Array1D<T>(lwork);
-				BO<T>.Getri(n, a, ipiv, work, lwork, out info);
+				GenericLapackRoutines<T>.Getri(n, a, ipiv, work, lwork, out info);
 			}
 		}
 
@@ -300,7 +300,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			// a real rwork.
 			Array1D<T> work = new Array1D<T>(4 * n);
 			Array1D<int> iwork = new Array1D<int>(n);
-			BO<T>.Gecon(norm, n, a, anorm, out rcond, work, iwork, out info);
+			GenericLapackRoutines<T>.Gecon(norm, n, a, anorm, out rcond, work, iwork, out info);
 		}
 
 		public override void QRDecompose(int m, int n, Array2D<T> a, Array1D<T> tau, out int info)
@@ -311,10 +311,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			}
 			else
 			{
-				int blockSize = BO<T>.Z(1, "DGEQRF", " ", m, n, -1, -1);
+				int blockSize = GenericLapackRoutines<T>.Z(1, "DGEQRF", " ", m, n, -1, -1);
 				int lwork = n * blockSize;
 				Array1D<T> work = new Array1D<T>(lwork);
-				BO<T>.Geqrf(m, n, a, tau, work, lwork, out info);
+				GenericLapackRoutines<T>.Geqrf(m, n, a, tau, work, lwork, out info);
 			}
 		}
 
@@ -335,12 +335,12 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 				}
 				else
 				{
-					int blockSize = BO<T>.Z(1, "DGEQRF", " ", m, n, -1, -1);
+					int blockSize = GenericLapackRoutines<T>.Z(1, "DGEQRF", " ", m, n, -1, -1);
 					// For n = 10 and a block size of 32, this gives 2 * 10 + 11 * 32 = 372.
 					lwork = 2 * n + (n + 1) * blockSize;
 				}
 				Array1D<T> work = new Array1D<T>(lwork);
-				BO<T>.Geqp3(m, n, a, jpvt, tau, work, lwork, out info);
+				GenericLapackRoutines<T>.Geqp3(m, n, a, jpvt, tau, work, lwork, out info);
 			}
 		}
 
@@ -351,39 +351,39 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			// value.
 			trans &= Operations<T>.TransposeMask;
 			string options = ManagedLapack.ToLapackChar(side).ToString() + ManagedLapack.ToLapackChar(trans).ToString();
-			int blockSize = System.Math.Min(64, BO<T>.Z(1, "DORMQR", options, m, n, k, -1));
+			int blockSize = System.Math.Min(64, GenericLapackRoutines<T>.Z(1, "DORMQR", options, m, n, k, -1));
 			// Here the block size is computed before the order. The result is the same as in the
 			// complex version.
 			int order = side == MatrixOperationSide.Left ? n : m;
 			int lwork = System.Math.Max(1, order) * blockSize;
 			Array1D<T> work = new Array1D<T>(lwork);
-			BO<T>.DORMQR(side, trans, m, n, k, a, tau, c, work, lwork, out info);
+			GenericLapackRoutines<T>.DORMQR(side, trans, m, n, k, a, tau, c, work, lwork, out info);
 		}
 
 		public override void SymmetricDecompose(MatrixTriangle storageTriangle, int n, Array2D<T> a, Array1D<int> ipiv, out int info)
 		{
-			int blockSize = BO<T>.Z(1, "DSYTRF", ManagedLapack.ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1);
+			int blockSize = GenericLapackRoutines<T>.Z(1, "DSYTRF", ManagedLapack.ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1);
 			int lwork = n * blockSize;
 			Array1D<T> work = new Array1D<T>(lwork);
-			BO<T>.O(storageTriangle, n, a, ipiv, work, lwork, out info);
+			GenericLapackRoutines<T>.O(storageTriangle, n, a, ipiv, work, lwork, out info);
 		}
 
 		public override void SymmetricSolve(MatrixTriangle storageTriangle, int n, int nrhs, Array2D<T> a, Array1D<int> ipiv, Array2D<T> b, out int info)
 		{
-			BO<T>.V(storageTriangle, n, nrhs, a, ipiv, b, out info);
+			GenericLapackRoutines<T>.V(storageTriangle, n, nrhs, a, ipiv, b, out info);
 		}
 
 		public override void SymmetricInvert(MatrixTriangle storageTriangle, int n, Array2D<T> a, Array1D<int> ipiv, out int info)
 		{
 			Array1D<T> work = new Array1D<T>(n);
-			BO<T>.O(storageTriangle, n, a, ipiv, work, out info);
+			GenericLapackRoutines<T>.O(storageTriangle, n, a, ipiv, work, out info);
 		}
 
 		public override void SymmetricEstimateCondition(MatrixTriangle storageTriangle, int n, Array2D<T> a, Array1D<int> ipiv, T anorm, out T rcond, out int info)
 		{
 			Array1D<T> work = new Array1D<T>(2 * n);
 			Array1D<int> iwork = new Array1D<int>(n);
-			BO<T>.O(storageTriangle, n, a, ipiv, anorm, out rcond, work, iwork, out info);
+			GenericLapackRoutines<T>.O(storageTriangle, n, a, ipiv, anorm, out rcond, work, iwork, out info);
 		}
 
 		public override void TriangularInvert(MatrixTriangle storageTriangle, MatrixDiagonal diag, int n, Array2D<T> a, out int info)
@@ -393,7 +393,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)n * n * n))
 				nativeOperations.TriangularInvert(storageTriangle, diag, n, a, out info);
 			else
-				BO<T>.V(storageTriangle, diag, n, a, out info);
+				GenericLapackRoutines<T>.V(storageTriangle, diag, n, a, out info);
 		}
 
 		public override void TriangularSolve(MatrixTriangle storageTriangle, TransposeOperation trans, MatrixDiagonal diag, int n, int nrhs, Array2D<T> a, Array2D<T> b, out int info)
@@ -401,7 +401,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)n * n * nrhs))
 				nativeOperations.TriangularSolve(storageTriangle, trans, diag, n, nrhs, a, b, out info);
 			else
-				BO<T>.Trtrs(storageTriangle, trans, diag, n, nrhs, a, b, out info);
+				GenericLapackRoutines<T>.Trtrs(storageTriangle, trans, diag, n, nrhs, a, b, out info);
 		}
 
 		public override void TriangularEstimateCondition(MatrixNorm norm, MatrixTriangle storageTriangle, MatrixDiagonal diag, int n, Array2D<T> a, out T rcond, out int info)
@@ -414,7 +414,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			{
 				Array1D<T> work = new Array1D<T>(3 * n);
 				Array1D<int> iwork = new Array1D<int>(n);
-				BO<T>.Trcon(norm, storageTriangle, diag, n, a, out rcond, work, iwork, out info);
+				GenericLapackRoutines<T>.Trcon(norm, storageTriangle, diag, n, a, out rcond, work, iwork, out info);
 			}
 		}
 
@@ -428,7 +428,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			{
 				Array1D<T> work = new Array1D<T>(3 * n);
 				Array1D<int> iwork = new Array1D<int>(n);
-				BO<T>.Pocon(storageTriangle, n, a, anorm, out rcond, work, iwork, out info);
+				GenericLapackRoutines<T>.Pocon(storageTriangle, n, a, anorm, out rcond, work, iwork, out info);
 			}
 		}
 
@@ -437,7 +437,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)n * n * n))
 				nativeOperations.CholeskyDecompose(storageTriangle, n, a, out info);
 			else
-				BO<T>.Potrf(storageTriangle, n, a, out info);
+				GenericLapackRoutines<T>.Potrf(storageTriangle, n, a, out info);
 		}
 
 		public override void CholeskyInvert(MatrixTriangle storageTriangle, int n, Array2D<T> a, out int info)
@@ -445,7 +445,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)n * n * n))
 				nativeOperations.CholeskyInvert(storageTriangle, n, a, out info);
 			else
-				BO<T>.Potri(storageTriangle, n, a, out info);
+				GenericLapackRoutines<T>.Potri(storageTriangle, n, a, out info);
 		}
 
 		public override void CholeskySolve(MatrixTriangle storageTriangle, int n, int nrhs, Array2D<T> a, Array2D<T> b, out int info)
@@ -453,7 +453,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)n * n * nrhs))
 				nativeOperations.CholeskySolve(storageTriangle, n, nrhs, a, b, out info);
 			else
-				BO<T>.Potrs(storageTriangle, n, nrhs, a, b, out info);
+				GenericLapackRoutines<T>.Potrs(storageTriangle, n, nrhs, a, b, out info);
 		}
 
 		public override void SingularValueDecompose(char jobz, int m, int n, Array2D<T> a, Array1D<T> s, Array2D<T> u, Array2D<T> vt, out int info)
@@ -470,10 +470,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 				Array1D<T> work = new Array1D<T>(1);
 				// This is a workspace-size query. The optimal length comes back in work[0] and is
 				// used for the real call.
-				BO<T>.Gesdd(jobz, m, n, a, s, u, vt, work, -1, iwork, out info);
+				GenericLapackRoutines<T>.Gesdd(jobz, m, n, a, s, u, vt, work, -1, iwork, out info);
 				int lwork = Operations<T>.ToInt32.Invoke(work[0]);
 				work = new Array1D<T>(lwork);
-				BO<T>.Gesdd(jobz, m, n, a, s, u, vt, work, lwork, iwork, out info);
+				GenericLapackRoutines<T>.Gesdd(jobz, m, n, a, s, u, vt, work, lwork, iwork, out info);
 			}
 		}
 
@@ -483,7 +483,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)m * n * (kl + ku)))
 				nativeOperations.BandLUDecompose(m, n, kl, ku, ab, ipiv, out info);
 			else
-				BO<T>.Gbtrf(m, n, kl, ku, ab, ipiv, out info);
+				GenericLapackRoutines<T>.Gbtrf(m, n, kl, ku, ab, ipiv, out info);
 		}
 
 		public override void BandLUSolve(TransposeOperation trans, int n, int kl, int ku, int nrhs, Array2D<T> ab, Array1D<int> ipiv, Array2D<T> b, out int info)
@@ -491,7 +491,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)n * nrhs * (kl + ku)))
 				nativeOperations.BandLUSolve(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
 			else
-				BO<T>.AB(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
+				GenericLapackRoutines<T>.AB(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
 		}
 
 		public override void BandLUEstimateCondition(MatrixNorm norm, int n, int kl, int ku, Array2D<T> ab, Array1D<int> ipiv, T anorm, out T rcond, out int info)
@@ -504,7 +504,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			{
 				Array1D<T> work = new Array1D<T>(4 * n);
 				Array1D<int> iwork = new Array1D<int>(n);
-				BO<T>.Gbcon(norm, n, kl, ku, ab, ipiv, anorm, out rcond, work, iwork, out info);
+				GenericLapackRoutines<T>.Gbcon(norm, n, kl, ku, ab, ipiv, anorm, out rcond, work, iwork, out info);
 			}
 		}
 
@@ -513,7 +513,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)n * nrhs * kd))
 				nativeOperations.BandTriangularSolve(storageTriangle, trans, diag, n, kd, nrhs, ab, b, out info);
 			else
-				BO<T>.Tbtrs(storageTriangle, trans, diag, n, kd, nrhs, ab, b, out info);
+				GenericLapackRoutines<T>.Tbtrs(storageTriangle, trans, diag, n, kd, nrhs, ab, b, out info);
 		}
 
 		public override void BandCholeskyDecompose(MatrixTriangle storageTriangle, int n, int kd, Array2D<T> ab, out int info)
@@ -521,7 +521,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)n * n * kd))
 				nativeOperations.BandCholeskyDecompose(storageTriangle, n, kd, ab, out info);
 			else
-				BO<T>.Pbtrf(storageTriangle, n, kd, ab, out info);
+				GenericLapackRoutines<T>.Pbtrf(storageTriangle, n, kd, ab, out info);
 		}
 
 		public override void BandCholeskySolve(MatrixTriangle storageTriangle, int n, int kd, int nrhs, Array2D<T> ab, Array2D<T> b, out int info)
@@ -529,7 +529,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)n * nrhs * kd))
 				nativeOperations.BandCholeskySolve(storageTriangle, n, kd, nrhs, ab, b, out info);
 			else
-				BO<T>.Pbtrs(storageTriangle, n, kd, nrhs, ab, b, out info);
+				GenericLapackRoutines<T>.Pbtrs(storageTriangle, n, kd, nrhs, ab, b, out info);
 		}
 
 		public override void BandCholeskyEstimateCondition(MatrixTriangle storageTriangle, int n, int kd, Array2D<T> ab, T aNorm, out T rcond, out int info)
@@ -542,7 +542,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			{
 				Array1D<T> work = new Array1D<T>(3 * n);
 				Array1D<int> iwork = new Array1D<int>(n);
-				BO<T>.Pbcon(storageTriangle, n, kd, ab, aNorm, out rcond, work, iwork, out info);
+				GenericLapackRoutines<T>.Pbcon(storageTriangle, n, kd, ab, aNorm, out rcond, work, iwork, out info);
 			}
 		}
 
@@ -570,11 +570,11 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 				}
 				// The length is raised, if needed, to 2n plus the DSYTRD block size, so the
 				// tridiagonal reduction has room for its blocked path.
-				lwork = System.Math.Max(lwork, 2 * n + BO<T>.Z(1, "DSYTRD", ManagedLapack.ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1));
+				lwork = System.Math.Max(lwork, 2 * n + GenericLapackRoutines<T>.Z(1, "DSYTRD", ManagedLapack.ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1));
 			}
 			Array1D<int> iwork = new Array1D<int>(liwork);
 			Array1D<T> work = new Array1D<T>(lwork);
-			BO<T>.O(jobz, storageTriangle, n, a, w, work, lwork, iwork, liwork, out info);
+			GenericLapackRoutines<T>.O(jobz, storageTriangle, n, a, w, work, lwork, iwork, liwork, out info);
 		}
 
 		public override void EigenvalueDecompose(char jobvl, char jobvr, int n, Array2D<T> a, Array1D<T> wr, Array1D<T> wi, Array2D<T> vl, Array2D<T> vr, out int info)
@@ -588,10 +588,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 				Array1D<T> work = new Array1D<T>(1);
 				// The query call fills only work[0]. The arrays wr, wi, vl and vr are filled by
 				// the second call.
-				BO<T>.Geev(jobvl, jobvr, n, a, wr, wi, vl, vr, work, -1, out info);
+				GenericLapackRoutines<T>.Geev(jobvl, jobvr, n, a, wr, wi, vl, vr, work, -1, out info);
 				int lwork = Operations<T>.ToInt32.Invoke(work[0]);
 				work = new Array1D<T>(lwork);
-				BO<T>.Geev(jobvl, jobvr, n, a, wr, wi, vl, vr, work, lwork, out info);
+				GenericLapackRoutines<T>.Geev(jobvl, jobvr, n, a, wr, wi, vl, vr, work, lwork, out info);
 			}
 		}
 
