@@ -25,12 +25,12 @@ namespace Extreme
 			/// <returns>An instance of <see cref="DecompositionFactory&lt;A&gt;"/>.</returns>
 			private static DecompositionFactory<A> CreateInstance()
 			{
-				// For Complex<T>, the instance is GO<T>, created by reflection. GO<T> must derive
+				// For Complex<T>, the instance is ComplexDecompositionFactory<T>, created by reflection. ComplexDecompositionFactory<T> must derive
 				// from this factory for Complex<T> and have a public parameterless constructor, or
 				// the creation or cast fails.
 				if (typeof(A).IsGenericType && typeof(A).GetGenericTypeDefinition() == typeof(Mathematics.Complex<>))
 				{
-					var aprovider = typeof(GO<>).MakeGenericType(typeof(A).GetGenericArguments());
+					var aprovider = typeof(ComplexDecompositionFactory<>).MakeGenericType(typeof(A).GetGenericArguments());
 					return (DecompositionFactory<A>)System.Activator.CreateInstance(aprovider);
 				}
 				else
@@ -60,7 +60,7 @@ namespace Extreme
 			/// </summary>
 			public System.Type Type
 			{
-				// Always reports the base factory type, even when the instance is a GO subtype.
+				// Always reports the base factory type, even when the instance is a ComplexDecompositionFactory subtype.
 				get { return typeof(DecompositionFactory<A>); }
 			}
 
@@ -84,23 +84,23 @@ namespace Extreme
 
 			public virtual Mathematics.Generic.LinearAlgebra.IndefiniteDecomposition<A> CreateSymmetricIndefinite(Mathematics.Generic.Matrix<A> matrix, bool overwrite)
 			{
-				return new KN<A>(matrix, overwrite);
+				return new IndefiniteDecompositionImplementation<A>(matrix, overwrite);
 			}
 
 			/// <summary>
-			/// The base factory uses the same KN type for symmetric and Hermitian indefinite
+			/// The base factory uses the same IndefiniteDecompositionImplementation type for symmetric and Hermitian indefinite
 			/// matrices.
 			/// </summary>
 			public virtual Mathematics.Generic.LinearAlgebra.IndefiniteDecomposition<A> CreateHermitianIndefinite(Mathematics.Generic.Matrix<A> matrix, bool overwrite)
 			{
-				return new KN<A>(matrix, overwrite);
+				return new IndefiniteDecompositionImplementation<A>(matrix, overwrite);
 			}
 
 			public virtual Mathematics.Generic.LinearAlgebra.QRDecomposition<A> CreateQR(Mathematics.Generic.Matrix<A> matrix, bool overwrite)
 			{
 				// QR, SVD and the general eigenvalue path all convert the input with AsDenseMatrix
 				// first.
-				return new IN<A>(matrix.AsDenseMatrix(), overwrite);
+				return new QRDecompositionImplementation<A>(matrix.AsDenseMatrix(), overwrite);
 			}
 
 			public virtual Mathematics.Generic.LinearAlgebra.EigenvalueDecomposition<A> CreateEigenvalue(Mathematics.Generic.Matrix<A> matrix, bool overwrite)
@@ -116,7 +116,7 @@ namespace Extreme
 
 			public virtual Mathematics.Generic.LinearAlgebra.SingularValueDecomposition<A> CreateSingularValue(Mathematics.Generic.Matrix<A> matrix, Mathematics.LinearAlgebra.SingularValueDecompositionFactors factors, bool overwrite)
 			{
-				return new JN<A>(matrix.AsDenseMatrix(), factors, overwrite);
+				return new SingularValueDecompositionImplementation<A>(matrix.AsDenseMatrix(), factors, overwrite);
 			}
 			#endregion
 
@@ -142,7 +142,7 @@ namespace Extreme
 
 			public virtual Mathematics.Generic.LinearAlgebra.CholeskyDecomposition<A> CreateSparseCholesky(Mathematics.Generic.LinearAlgebra.SparseCompressedColumnMatrix<A> matrix, bool overwrite)
 			{
-				return new LN<A>(matrix, overwrite);
+				return new SparseCholeskyDecomposition<A>(matrix, overwrite);
 			}
 			#endregion
 

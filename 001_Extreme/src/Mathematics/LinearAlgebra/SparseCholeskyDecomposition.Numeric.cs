@@ -9,7 +9,7 @@ namespace Extreme.Mathematics.LinearAlgebra {
         /// </summary>
         private int[] SymbolicL(int n, int m, CompressedColumnPattern lower, Eliminator eliminator) {
             tree = new PQ(n, lower.dpj(n, m));
-            return LN<double>.YF(n, m, lower, tree);
+            return SparseCholeskyDecomposition<double>.YF(n, m, lower, tree);
         }
 
         /// <summary>
@@ -17,7 +17,7 @@ namespace Extreme.Mathematics.LinearAlgebra {
         /// </summary>
         private bool TryNumeric() {
             var A = (SparseCompressedColumnMatrix)BaseMatrix;
-            return new LN<double>(A.Data, false).TryNumeric(Permutation, L.Data, tree);
+            return new SparseCholeskyDecomposition<double>(A.Data, false).TryNumeric(Permutation, L.Data, tree);
         }
     }
 }

@@ -9,14 +9,14 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
     /// LU factorization of a complex band matrix with row pivoting only; the factors share one band
     /// storage array, so the factors and every solve read the same buffer.
     /// </summary>
-    sealed class WM<A> : LUDecomposition<Complex<A>>
+    sealed class ComplexBandLUDecomposition<A> : LUDecomposition<Complex<A>>
     {
         int lowerBandwidth, upperBandwidth;
         Array2D<Complex<A>> factorStorage;
         PivotVector pivots;
         A oneNorm, singularityThreshold;
 
-        public WM(BandMatrix<Complex<A>> bandMatrix, bool overwrite)
+        public ComplexBandLUDecomposition(BandMatrix<Complex<A>> bandMatrix, bool overwrite)
             : base(bandMatrix, overwrite)
         {
             singularityThreshold = Operations<A>.Epsilon;

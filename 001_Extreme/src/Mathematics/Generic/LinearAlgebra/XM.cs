@@ -11,7 +11,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
     /// Cholesky factorization of a complex Hermitian matrix; only the stored triangle is factored
     /// and the other factor is its conjugate transpose.
     /// </summary>
-    sealed class XM<A> : CholeskyDecomposition<Complex<A>>
+    sealed class ComplexCholeskyDecomposition<A> : CholeskyDecomposition<Complex<A>>
     {
         A oneNorm, singularityThreshold = Operations<A>.Epsilon;
         ReadOnlyCollection<Matrix<Complex<A>>> factors;
@@ -20,13 +20,13 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// Only this constructor scales the threshold by the dimension; the two-argument
         /// constructor keeps plain epsilon.
         /// </summary>
-        public XM(HermitianMatrix<Complex<A>> matrix)
+        public ComplexCholeskyDecomposition(HermitianMatrix<Complex<A>> matrix)
             : this(matrix, false)
         {
             singularityThreshold = Operations<A>.Multiply(Operations<A>.Epsilon,
                 Operations<A>.FromInt32(Math.Min(matrix.RowCount, matrix.ColumnCount)));
         }
-        public XM(HermitianMatrix<Complex<A>> matrix, bool overwrite)
+        public ComplexCholeskyDecomposition(HermitianMatrix<Complex<A>> matrix, bool overwrite)
             : base(matrix, overwrite)
         {
             if (object.ReferenceEquals(matrix, null))

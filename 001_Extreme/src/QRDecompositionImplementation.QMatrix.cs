@@ -3,15 +3,15 @@ using Extreme.Mathematics.Generic;
 
 namespace Extreme
 {
-    internal sealed partial class IN<A>
+    internal sealed partial class QRDecompositionImplementation<A>
     {
-        private partial class HN
+        private partial class QMatrix
         {
             /// <summary>
             /// The orthogonal factor Q (m by m, m the row count of the base matrix) of
             /// <paramref name="decomposition"/>, kept as its reflectors.
             /// </summary>
-            public HN(IN<A> decomposition)
+            public QMatrix(QRDecompositionImplementation<A> decomposition)
                 : base(decomposition.BaseMatrix.RowCount, decomposition.BaseMatrix.RowCount, ArrayAttributes.Default)
             {
                 O = decomposition;

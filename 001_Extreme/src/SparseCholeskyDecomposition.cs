@@ -6,7 +6,7 @@ using Extreme.Mathematics.Generic.LinearAlgebra;
 
 namespace Extreme
 {
-    internal sealed partial class LN<A> : CholeskyDecomposition<A>
+    internal sealed partial class SparseCholeskyDecomposition<A> : CholeskyDecomposition<A>
     {
         private A O;
         private SparseCompressedColumnMatrix<A> aaq;
@@ -14,7 +14,7 @@ namespace Extreme
         private VCB<int> aas;
         private bool[] aat;
 
-        public LN(SparseCompressedColumnMatrix<A> matrix, bool overwrite)
+        public SparseCholeskyDecomposition(SparseCompressedColumnMatrix<A> matrix, bool overwrite)
             : base(matrix, overwrite)
         {
             if (object.ReferenceEquals(matrix, null)) throw new ArgumentNullException("matrix");

@@ -7,8 +7,8 @@ using Extreme.Mathematics.LinearAlgebra;
 
 namespace Extreme
 {
-  // Class YM
-  internal class YM<A> : IndefiniteDecomposition<Complex<A>> where A : struct, IEquatable<A>, IComparable<A>
+  // Class ComplexHermitianIndefiniteDecomposition
+  internal class ComplexHermitianIndefiniteDecomposition<A> : IndefiniteDecomposition<Complex<A>> where A : struct, IEquatable<A>, IComparable<A>
   {
     // Local fields
     private HermitianMatrix<Complex<A>> hermDec;
@@ -16,7 +16,7 @@ namespace Extreme
     private A normCalculated;
 
     // Constructors
-    public YM(Matrix<Complex<A>> matrix, bool overwrite)
+    public ComplexHermitianIndefiniteDecomposition(Matrix<Complex<A>> matrix, bool overwrite)
       : base(matrix, overwrite)
     {
     }

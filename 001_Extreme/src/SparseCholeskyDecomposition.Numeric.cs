@@ -78,7 +78,7 @@ namespace Extreme
     {
     }
 
-    internal sealed partial class LN<A>
+    internal sealed partial class SparseCholeskyDecomposition<A>
     {
         /// <summary>
         /// The number of nonzeros in each column of the Cholesky factor of the matrix of order

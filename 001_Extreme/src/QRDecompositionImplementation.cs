@@ -8,7 +8,7 @@ using Extreme.Mathematics.Generic.LinearAlgebra;
 
 namespace Extreme
 {
-    internal sealed partial class IN<A> : QRDecomposition<A>
+    internal sealed partial class QRDecompositionImplementation<A> : QRDecomposition<A>
     {
         /// <summary>
         /// Holds the packed QR factors once Decompose has run; it is either the caller's dense
@@ -19,7 +19,7 @@ namespace Extreme
         private A aam;
         #region Constructors & destructors
 
-        public IN(DenseMatrix<A> matrix, bool overwrite)
+        public QRDecompositionImplementation(DenseMatrix<A> matrix, bool overwrite)
             : base(matrix, overwrite)
         {
             // Gives the threshold a value before the null check; it is then rescaled by the row
@@ -83,7 +83,7 @@ namespace Extreme
                 TrimmedUpperTriangularFactor = upper;
             // Q is left implicit as reflectors plus scalars and is only applied to operands on
             // demand.
-            OrthogonalFactor = new HN(this);
+            OrthogonalFactor = new QMatrix(this);
             Done = true;
         }
 
@@ -107,9 +107,9 @@ namespace Extreme
 
         #endregion
 
-        private partial class HN : Matrix<A>
+        private partial class QMatrix : Matrix<A>
         {
-            private IN<A> O;
+            private QRDecompositionImplementation<A> O;
             private DenseMatrix<A> aan;
 
             private DenseVector<A> ApplyToVector(TransposeOperation operation, DenseVector<A> vector)

@@ -8,8 +8,8 @@ using Extreme.Mathematics.LinearAlgebra;
 
 namespace Extreme
 {
-  // Class ZM
-  internal class ZM<A> : LUDecomposition<Complex<A>> where A : struct, IEquatable<A>, IComparable<A>
+  // Class ComplexLUDecomposition
+  internal class ComplexLUDecomposition<A> : LUDecomposition<Complex<A>> where A : struct, IEquatable<A>, IComparable<A>
   {
     // Local fields
     private DenseMatrix<Complex<A>> lu; // Decomposed matrix
@@ -19,7 +19,7 @@ namespace Extreme
     private A threshold = Operations<A>.Epsilon;
 
     // Constructors
-    public ZM(Matrix<Complex<A>> matrix, bool overwrite)
+    public ComplexLUDecomposition(Matrix<Complex<A>> matrix, bool overwrite)
       : base(matrix, overwrite)
     {
       if(object.ReferenceEquals(matrix, null))
@@ -210,7 +210,7 @@ namespace Extreme
 
       Vector<Complex<A>> diagonal = lu.GetDiagonal(0);
       int result = 0;
-      // Unlike YM.Rank, a diagonal magnitude equal to the tolerance still counts toward the rank.
+      // Unlike ComplexHermitianIndefiniteDecomposition.Rank, a diagonal magnitude equal to the tolerance still counts toward the rank.
       for(int i = 0; i < diagonal.Length; i++)
         if(Operations<A>.GreaterThanOrEqual(diagonal[i].Magnitude, tolerance.Re))
           result++;

@@ -9,14 +9,14 @@ using Extreme.Mathematics.LinearAlgebra;
 
 namespace Extreme
 {
-    internal class KN<A> : IndefiniteDecomposition<A>
+    internal class IndefiniteDecompositionImplementation<A> : IndefiniteDecomposition<A>
     {
         private SymmetricMatrix<A> factors;
         private int[] pivots;
         private A matrixNorm;
         #region Constructors & destructors
 
-        public KN(Matrix<A> matrix, bool overwrite)
+        public IndefiniteDecompositionImplementation(Matrix<A> matrix, bool overwrite)
             : base(matrix, overwrite)
         { }
 

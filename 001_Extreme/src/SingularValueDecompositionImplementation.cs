@@ -9,13 +9,13 @@ using Extreme.Mathematics.LinearAlgebra;
 
 namespace Extreme
 {
-    internal class JN<A> : SingularValueDecomposition<A>
+    internal class SingularValueDecompositionImplementation<A> : SingularValueDecomposition<A>
     {
         /// <summary>
         /// Which singular vectors are produced depends on factors; a thin request makes them
         /// rows×count and columns×count.
         /// </summary>
-        public JN(DenseMatrix<A> matrix, SingularValueDecompositionFactors factors, bool overwrite)
+        public SingularValueDecompositionImplementation(DenseMatrix<A> matrix, SingularValueDecompositionFactors factors, bool overwrite)
             : base(matrix, factors, overwrite)
         { }
 

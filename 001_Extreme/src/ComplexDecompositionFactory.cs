@@ -10,7 +10,7 @@ namespace Extreme
     /// Chooses managed decomposition classes for complex matrices; each override only wraps the
     /// argument in a decomposition object, and the work is left to that object.
     /// </summary>
-    internal class GO<A> : DecompositionFactory<Complex<A>> where A : struct, IEquatable<A>, IComparable<A>
+    internal class ComplexDecompositionFactory<A> : DecompositionFactory<Complex<A>> where A : struct, IEquatable<A>, IComparable<A>
     {
         /// <summary>
         /// Computes the LU decomposition using fully managed code.
@@ -21,7 +21,7 @@ namespace Extreme
         /// <returns>An <see cref="LUDecomposition{T}"/> that holds the results of the decomposition.</returns>
         public override LUDecomposition<Complex<A>> CreateLU(Matrix<Complex<A>> matrix, bool includeFactors)
         {
-            return new ZM<A>(matrix, includeFactors);
+            return new ComplexLUDecomposition<A>(matrix, includeFactors);
         }
         /// <summary>
         /// Computes the Cholesky decomposition using fully managed code.
@@ -40,7 +40,7 @@ namespace Extreme
             // was not a HermitianMatrix.
             if (hermitian == null) throw new ArgumentException();
 
-            return new XM<A>(hermitian, includeFactors);
+            return new ComplexCholeskyDecomposition<A>(hermitian, includeFactors);
         }
 
         /// <summary>
@@ -53,7 +53,7 @@ namespace Extreme
         /// of the factorization.</returns>
         public override IndefiniteDecomposition<Complex<A>> CreateHermitianIndefinite(Matrix<Complex<A>> matrix, bool includeFactors)
         {
-            return new YM<A>(matrix, includeFactors);
+            return new ComplexHermitianIndefiniteDecomposition<A>(matrix, includeFactors);
         }
 
         /// <summary>
@@ -116,7 +116,7 @@ namespace Extreme
         /// <returns>An <see cref="LUDecomposition{T}"/> that holds the results of the decomposition.</returns>
         public override LUDecomposition<Complex<A>> CreateBandLU(BandMatrix<Complex<A>> matrix, bool includeFactors)
         {
-            return new WM<A>(matrix, includeFactors);
+            return new ComplexBandLUDecomposition<A>(matrix, includeFactors);
         }
 
         /// <summary>
@@ -154,7 +154,7 @@ namespace Extreme
         /// <returns>An <see cref="CholeskyDecomposition{T}"/> that holds the results of the decomposition.</returns>
         public override CholeskyDecomposition<Complex<A>> CreateSparseCholesky(SparseCompressedColumnMatrix<Complex<A>> matrix, bool includeFactors)
         {
-            return new LN<Complex<A>>(matrix, includeFactors);
+            return new SparseCholeskyDecomposition<Complex<A>>(matrix, includeFactors);
         }
 
         /// <summary>
