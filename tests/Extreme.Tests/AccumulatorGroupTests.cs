@@ -8,7 +8,7 @@ namespace Extreme.Tests
         public void VarianceOfIntegerGroupFollowsAddAndRemove()
         {
             // {1, 3, 5}: mean 3, squared deviations 4 + 0 + 4 = 8, variance 8 / 2 = 4.
-            var acc = new Int32ToDoubleAccumulator<double, DC.UB>();
+            var acc = new Int32ToDoubleAccumulator<double, Accumulators.Variance>();
             acc.Reset();
             acc.Add(1); acc.Add(3); acc.Add(5);
             Assert.True(acc.HasValue);
@@ -22,7 +22,7 @@ namespace Extreme.Tests
         public void MomentAccumulatorKeepsSumsOfPowersOfDeviations()
         {
             // {1, 2, 3, 10}: mean 4, deviations -3, -2, -1, 6.
-            var acc = new DC.TB();
+            var acc = new Accumulators.Moments();
             acc.Reset();
             foreach (var x in new double[] { 1, 2, 3, 10 }) acc.Add(x);
             Assert.Equal(4, acc.CurrentValue.n);

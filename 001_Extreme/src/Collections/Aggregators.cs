@@ -847,23 +847,23 @@ namespace Extreme.Collections
                 switch (Type.GetTypeCode(type))
                 {
                     case TypeCode.Double:
-                        aggregator = new DelegateAggregator2<double, double, DC.NB>();
+                        aggregator = new DelegateAggregator2<double, double, Accumulators.Correlation>();
                         break;
                     case TypeCode.Int32:
-                        aggregator = new DelegateAggregator2<int, double, Int32ToDoubleAccumulator2<double, DC.NB>>();
+                        aggregator = new DelegateAggregator2<int, double, Int32ToDoubleAccumulator2<double, Accumulators.Correlation>>();
                         break;
                     case TypeCode.Single:
-                        aggregator = new DelegateAggregator2<float, double, SingleToDoubleAccumulator2<double, DC.NB>>();
+                        aggregator = new DelegateAggregator2<float, double, SingleToDoubleAccumulator2<double, Accumulators.Correlation>>();
                         break;
                     case TypeCode.Decimal:
-                        aggregator = new DelegateAggregator2<decimal, double, DC.OB>();
+                        aggregator = new DelegateAggregator2<decimal, double, Accumulators.DecimalCorrelation>();
                         break;
                     default:
                         // For other types the accumulator and aggregator types are closed over the
                         // element type by reflection. MakeGenericType throws ArgumentException if
                         // the type does not satisfy their generic constraints, and Activator
                         // requires a public parameterless constructor.
-                        Type accumulatorType = typeof (DC.PB<>).MakeGenericType(
+                        Type accumulatorType = typeof (Accumulators.Correlation<>).MakeGenericType(
                             type);
                         Type aggregatorType = typeof (DelegateAggregator2<,,>).MakeGenericType(type, typeof (double),
                                                                                accumulatorType);
@@ -1080,13 +1080,13 @@ namespace Extreme.Collections
                 {
 
                     case TypeCode.Int32:
-                        aggregator = new DelegateAggregator2<int, double, Int32ToDoubleAccumulator2<double, DC.QB>>();
+                        aggregator = new DelegateAggregator2<int, double, Int32ToDoubleAccumulator2<double, Accumulators.Covariance>>();
                         break;
                     case TypeCode.Double:
-                        aggregator = new DelegateAggregator2<double, double, DC.QB>();
+                        aggregator = new DelegateAggregator2<double, double, Accumulators.Covariance>();
                         break;
                     case TypeCode.Single:
-                        aggregator = new DelegateAggregator2<float, double, SingleToDoubleAccumulator2<double, DC.QB>>();
+                        aggregator = new DelegateAggregator2<float, double, SingleToDoubleAccumulator2<double, Accumulators.Covariance>>();
                         break;
                     default:
                         aggregator = null;
@@ -1284,7 +1284,7 @@ namespace Extreme.Collections
                         // Integer input is handled by wrapping the double-based accumulator, so
                         // the statistics are computed in double.
                         aggregator = new DelegateAggregator<int, double, YD<double>,
-                            Int32ToDoubleAccumulator<YD<double>, DC.TB>>(_fv1);
+                            Int32ToDoubleAccumulator<YD<double>, Accumulators.Moments>>(_fv1);
                         break;
                     case TypeCode.Double:
                         if (_fv3 == null)
@@ -1294,7 +1294,7 @@ namespace Extreme.Collections
                             _fv3 = f;
                         }
                         aggregator = new DelegateAggregator<double, double, YD<double>,
-                            DC.TB>(_fv3);
+                            Accumulators.Moments>(_fv3);
                         break;
                     default:
                         aggregator = null;
@@ -1335,7 +1335,7 @@ namespace Extreme.Collections
                         // As with skewness, integers reuse the double accumulator through a
                         // wrapper.
                         aggregator = new DelegateAggregator<int, double, YD<double>,
-                            Int32ToDoubleAccumulator<YD<double>, DC.TB>>(_fv1);
+                            Int32ToDoubleAccumulator<YD<double>, Accumulators.Moments>>(_fv1);
                         break;
                     case TypeCode.Double:
                         if (_fv3 == null)
@@ -1345,7 +1345,7 @@ namespace Extreme.Collections
                             _fv3 = f;
                         }
                         aggregator = new DelegateAggregator<double, double, YD<double>,
-                            DC.TB>(_fv3);
+                            Accumulators.Moments>(_fv3);
                         break;
                     default:
                         aggregator = null;
@@ -2870,7 +2870,7 @@ namespace Extreme.Collections
                             Func<double, double> f = z => Math.Sqrt(z);
                             _fd1 = f;
                         }
-                        aggregator = new DelegateAggregator<double, double, DC.UB>(_fd1);
+                        aggregator = new DelegateAggregator<double, double, Accumulators.Variance>(_fd1);
                         break;
                     case TypeCode.Int32:
                         if (_fd2 == null)
@@ -2878,7 +2878,7 @@ namespace Extreme.Collections
                             Func<double, double> f = z => Math.Sqrt(z);
                             _fd2 = f;
                         }
-                        aggregator = new DelegateAggregator<int, double, Int32ToDoubleAccumulator<double, DC.UB>>(_fd2);
+                        aggregator = new DelegateAggregator<int, double, Int32ToDoubleAccumulator<double, Accumulators.Variance>>(_fd2);
                         break;
                     case TypeCode.Single:
                         if (_fd3 == null)
@@ -2886,7 +2886,7 @@ namespace Extreme.Collections
                             Func<double, double> f = z => Math.Sqrt(z);
                             _fd3 = f;
                         }
-                        aggregator = new DelegateAggregator<float, double, SingleToDoubleAccumulator<double, DC.UB>>(_fd3);
+                        aggregator = new DelegateAggregator<float, double, SingleToDoubleAccumulator<double, Accumulators.Variance>>(_fd3);
                         break;
                     case TypeCode.Decimal:
                         if (_fd4 == null)
@@ -2896,14 +2896,14 @@ namespace Extreme.Collections
                             _fd4 = f;
                         }
                         aggregator = new DelegateAggregator<decimal, double,
-                            DC.VB>(_fd4);
+                            Accumulators.DecimalVariance>(_fd4);
                         break;
                     default:
                         // For other types a square-root delegate is built with expression trees:
                         // the parameter is converted to double and passed to Math.Sqrt. The
                         // delegate is then compiled and given to the constructor of the reflected
                         // aggregator type.
-                        Type typeAccum = typeof(DC.WB<>).MakeGenericType(type);
+                        Type typeAccum = typeof(Accumulators.Variance<>).MakeGenericType(type);
                         Type aggregatorType = typeof(DelegateAggregator<,,>)
                             .MakeGenericType(type, typeof(double), typeAccum);
 
@@ -2946,13 +2946,13 @@ namespace Extreme.Collections
                     case TypeCode.Int32:
                         // Int32 and Single are wrapped around the double variance accumulator, so
                         // their variance is computed in double.
-                        aggregator = new DelegateAggregator<int, double, Int32ToDoubleAccumulator<double, DC.UB>>();
+                        aggregator = new DelegateAggregator<int, double, Int32ToDoubleAccumulator<double, Accumulators.Variance>>();
                         break;
                     case TypeCode.Double:
-                        aggregator = new DelegateAggregator<double, double, DC.UB>();
+                        aggregator = new DelegateAggregator<double, double, Accumulators.Variance>();
                         break;
                     case TypeCode.Single:
-                        aggregator = new DelegateAggregator<float, double, SingleToDoubleAccumulator<double, DC.UB>>();
+                        aggregator = new DelegateAggregator<float, double, SingleToDoubleAccumulator<double, Accumulators.Variance>>();
                         break;
                     default:
                         // Types without a specialization return false with a null aggregator.
@@ -2981,13 +2981,13 @@ namespace Extreme.Collections
                 {
                     case TypeCode.Double:
                         // Int32 and Single inputs are adapted onto the double accumulator.
-                        aggregator = new DelegateAggregator2<double, double, DC.AC>();
+                        aggregator = new DelegateAggregator2<double, double, Accumulators.WeightedVariance>();
                         break;
                     case TypeCode.Int32:
-                        aggregator = new DelegateAggregator2<int, double, Int32ToDoubleAccumulator2<double, DC.AC>>();
+                        aggregator = new DelegateAggregator2<int, double, Int32ToDoubleAccumulator2<double, Accumulators.WeightedVariance>>();
                         break;
                     case TypeCode.Single:
-                        aggregator = new DelegateAggregator2<float, double, SingleToDoubleAccumulator2<double, DC.AC>>();
+                        aggregator = new DelegateAggregator2<float, double, SingleToDoubleAccumulator2<double, Accumulators.WeightedVariance>>();
                         break;
                     default:
                         aggregator = null;
@@ -3018,13 +3018,13 @@ namespace Extreme.Collections
                 switch (Type.GetTypeCode(type))
                 {
                     case TypeCode.Double:
-                        aggregator = new DelegateAggregator2<double, double, DC.XB>();
+                        aggregator = new DelegateAggregator2<double, double, Accumulators.WeightedMean>();
                         break;
                     case TypeCode.Int32:
-                        aggregator = new DelegateAggregator2<int, double, Int32ToDoubleAccumulator2<double, DC.XB>>();
+                        aggregator = new DelegateAggregator2<int, double, Int32ToDoubleAccumulator2<double, Accumulators.WeightedMean>>();
                         break;
                     case TypeCode.Single:
-                        aggregator = new DelegateAggregator2<float, double, SingleToDoubleAccumulator2<double, DC.XB>>();
+                        aggregator = new DelegateAggregator2<float, double, SingleToDoubleAccumulator2<double, Accumulators.WeightedMean>>();
                         break;
                     case TypeCode.Decimal:
                         if (_fd == null)
@@ -3034,13 +3034,13 @@ namespace Extreme.Collections
                         }
                         // Decimal input uses its own accumulator together with a square-root
                         // delegate.
-                        aggregator = new DelegateAggregator2<decimal, double, DC.YB>(_fd);
+                        aggregator = new DelegateAggregator2<decimal, double, Accumulators.DecimalWeightedMean>(_fd);
                         break;
                     default:
                         // Other types get an accumulator and aggregator closed over them by
                         // reflection, plus a compiled square-root delegate built from an
                         // expression tree.
-                        Type typeAccum = typeof (DC.ZB<>).MakeGenericType(type);
+                        Type typeAccum = typeof (Accumulators.WeightedMean<>).MakeGenericType(type);
                         Type aggregatorType = typeof (DelegateAggregator2<,,>)
                             .MakeGenericType(type, typeof (double), typeAccum);
 
@@ -3089,7 +3089,7 @@ namespace Extreme.Collections
                         }
                         // Weighted standard deviation uses the same accumulator as
                         // WeightedVariance and applies Math.Sqrt to its result.
-                        aggregator = new DelegateAggregator2<double, double, DC.AC>(_fd1);
+                        aggregator = new DelegateAggregator2<double, double, Accumulators.WeightedVariance>(_fd1);
                         break;
                     case TypeCode.Int32:
                         if (_fd2 == null)
@@ -3097,7 +3097,7 @@ namespace Extreme.Collections
                             Func<double, double> f = z => Math.Sqrt(z);
                             _fd2 = f;
                         }
-                        aggregator = new DelegateAggregator2<int, double, Int32ToDoubleAccumulator2<double, DC.AC>>(_fd2);
+                        aggregator = new DelegateAggregator2<int, double, Int32ToDoubleAccumulator2<double, Accumulators.WeightedVariance>>(_fd2);
                         break;
                     case TypeCode.Single:
                         if (_fd3 == null)
@@ -3105,7 +3105,7 @@ namespace Extreme.Collections
                             Func<double, double> f = z => Math.Sqrt(z);
                             _fd3 = f;
                         }
-                        aggregator = new DelegateAggregator2<float, double, SingleToDoubleAccumulator2<double, DC.AC>>(_fd3);
+                        aggregator = new DelegateAggregator2<float, double, SingleToDoubleAccumulator2<double, Accumulators.WeightedVariance>>(_fd3);
                         break;
                     case TypeCode.Decimal:
                         if (_fd4 == null)
@@ -3114,13 +3114,13 @@ namespace Extreme.Collections
                             _fd4 = f;
                         }
                         aggregator = new DelegateAggregator2<decimal, double,
-                            DC.BC>(_fd4);
+                            Accumulators.DecimalWeightedVariance>(_fd4);
                         break;
                     default:
                         // For other types the types are built by reflection and a compiled
                         // Math.Sqrt delegate is passed in. A type that violates the generic
                         // constraints makes MakeGenericType throw.
-                        Type typeAccum = typeof (DC.CC<>).MakeGenericType(type);
+                        Type typeAccum = typeof (Accumulators.WeightedVariance<>).MakeGenericType(type);
                         Type aggregatorType = typeof (DelegateAggregator2<,,>)
                             .MakeGenericType(type, typeof (double), typeAccum);
 

@@ -7,7 +7,7 @@ using System.Runtime.CompilerServices;
 
 namespace Extreme
 {
-    static partial class DC
+    static partial class Accumulators
     {
         #region Spearman Rho
 
@@ -19,7 +19,7 @@ namespace Extreme
         /// Running correlation of paired values. Both sums of squares and the sum of cross products
         /// are kept, so the ratio can be formed at any time.
         /// </summary>
-        public struct NB : IAccumulator2<double, double>, IAccumulator2<double, double, double>
+        public struct Correlation : IAccumulator2<double, double>, IAccumulator2<double, double, double>
         {
             int n;
             double mean1;
@@ -57,7 +57,7 @@ namespace Extreme
                 variance1 += (value1 - mean1) * (value1 - newMean1);
                 variance2 += (value2 - mean2) * (value2 - newMean2);
                 // The cross term pairs the old-mean deviation of the first series with the
-                // new-mean deviation of the second, the same as in QB.
+                // new-mean deviation of the second, the same as in Covariance.
                 covariance += (value1 - mean1) * (value2 - newMean2);
                 mean1 = newMean1;
                 mean2 = newMean2;
@@ -77,7 +77,7 @@ namespace Extreme
             }
 
             /// <summary>
-            /// One pair is enough to report here, while OB and PB require two.
+            /// One pair is enough to report here, while DecimalCorrelation and Correlation&lt;A&gt; require two.
             /// </summary>
             public bool HasValue => n > 0;
         }
@@ -90,7 +90,7 @@ namespace Extreme
         /// Decimal correlation. The square roots are taken separately on each sum of squares, using
         /// DMath.Sqrt.
         /// </summary>
-        public struct OB : IAccumulator2<decimal, double>, IAccumulator2<decimal, decimal, double>
+        public struct DecimalCorrelation : IAccumulator2<decimal, double>, IAccumulator2<decimal, decimal, double>
         {
             int n;
             decimal mean1;
@@ -147,10 +147,10 @@ namespace Extreme
         #region Generic Data Types
 
         /// <summary>
-        /// Generic correlation. Unlike OB, it multiplies the two sums of squares before taking a
+        /// Generic correlation. Unlike DecimalCorrelation, it multiplies the two sums of squares before taking a
         /// single Operations&lt;A&gt;.Sqrt.
         /// </summary>
-        public struct PB<A> : IAccumulator2<A, A, double>
+        public struct Correlation<A> : IAccumulator2<A, A, double>
         {
             int n;
             A mean1;
@@ -198,7 +198,7 @@ namespace Extreme
             }
             public void Remove(A value1, A value2)
             {
-                // This mirrors NB.Remove. The updates below read mean1 and mean2 before they are
+                // This mirrors Correlation.Remove. The updates below read mean1 and mean2 before they are
                 // replaced.
                 n--;
                 A newMean1 = Operations<A>.Subtract(mean1,

@@ -7,7 +7,7 @@ using System.Runtime.CompilerServices;
 
 namespace Extreme
 {
-    static partial class DC
+    static partial class Accumulators
     {
 
         #region Weighted Mean
@@ -20,7 +20,7 @@ namespace Extreme
         /// Running weighted mean. Each step moves the mean toward the value by the value's share of
         /// the total weight.
         /// </summary>
-        public struct XB : IAccumulator2<double, double>, IAccumulator2<double, double, double>
+        public struct WeightedMean : IAccumulator2<double, double>, IAccumulator2<double, double, double>
         {
             double weightSum;
             double mean;
@@ -65,9 +65,9 @@ namespace Extreme
 
         #region decimal
         /// <summary>
-        /// Decimal version of XB. Only CurrentValue converts to double.
+        /// Decimal version of WeightedMean. Only CurrentValue converts to double.
         /// </summary>
-        public struct YB : IAccumulator2<decimal, double>, IAccumulator2<decimal, decimal, double>
+        public struct DecimalWeightedMean : IAccumulator2<decimal, double>, IAccumulator2<decimal, decimal, double>
         {
             decimal weightSum;
             decimal mean;
@@ -103,9 +103,9 @@ namespace Extreme
 
         #region Generic Data Types
         /// <summary>
-        /// Generic version of XB. Weights have the same type A as the values.
+        /// Generic version of WeightedMean. Weights have the same type A as the values.
         /// </summary>
-        public struct ZB<A> : IAccumulator2<A, A, double>
+        public struct WeightedMean<A> : IAccumulator2<A, A, double>
         {
             A weightSum;
             A mean;

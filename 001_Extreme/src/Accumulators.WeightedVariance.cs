@@ -7,7 +7,7 @@ using System.Runtime.CompilerServices;
 
 namespace Extreme
 {
-    static partial class DC
+    static partial class Accumulators
     {
 
         #region Weighted Variance
@@ -21,7 +21,7 @@ namespace Extreme
         /// Running weighted variance. variance holds the weighted sum of squared deviations, and
         /// mean is kept alongside it so that both can be updated in one pass.
         /// </summary>
-        public struct AC : IAccumulator2<double, double>, IAccumulator2<double, double, double>
+        public struct WeightedVariance : IAccumulator2<double, double>, IAccumulator2<double, double, double>
         {
             double weightSum;
             double mean;
@@ -49,7 +49,7 @@ namespace Extreme
             {
                 weightSum += weight;
                 double newMean = mean + weight * (value - mean) / weightSum;
-                // Like Add in UB, this uses the old mean and newMean together, scaled by the
+                // Like Add in Variance, this uses the old mean and newMean together, scaled by the
                 // weight. For example, adding 1 with weight 1 and then 3 with weight 1 gives
                 // variance = 1 * (3 - 1) * (3 - 2) = 2.
                 variance += weight * (value - mean) * (value - newMean);
@@ -74,9 +74,9 @@ namespace Extreme
         #region decimal
 
         /// <summary>
-        /// Decimal weighted variance. Unlike AC, CurrentValue divides by the full weightSum.
+        /// Decimal weighted variance. Unlike WeightedVariance, CurrentValue divides by the full weightSum.
         /// </summary>
-        public struct BC : IAccumulator2<decimal, double>, IAccumulator2<decimal, decimal, double>
+        public struct DecimalWeightedVariance : IAccumulator2<decimal, double>, IAccumulator2<decimal, decimal, double>
         {
             decimal weightSum;
             decimal mean;
@@ -120,9 +120,9 @@ namespace Extreme
         #region Generic Data Types
 
         /// <summary>
-        /// Generic weighted variance. Like BC, it divides by weightSum, not by weightSum - 1.
+        /// Generic weighted variance. Like DecimalWeightedVariance, it divides by weightSum, not by weightSum - 1.
         /// </summary>
-        public struct CC<A> : IAccumulator2<A, A, double>
+        public struct WeightedVariance<A> : IAccumulator2<A, A, double>
         {
             A weightSum;
             A mean;

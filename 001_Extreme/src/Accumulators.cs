@@ -7,7 +7,7 @@ using System.Runtime.CompilerServices;
 
 namespace Extreme
 {
-    static partial class DC
+    static partial class Accumulators
     {
         #region Sample Variance
 
@@ -21,7 +21,7 @@ namespace Extreme
         /// Holds its running state as a YD&lt;double&gt; built from five zeros by Reset; HasValue
         /// reads only its n field.
         /// </summary>
-        public struct TB : IAccumulator<double, YD<double>>
+        public struct Moments : IAccumulator<double, YD<double>>
         {
             YD<double> _value;
             public void Reset()
@@ -80,7 +80,7 @@ namespace Extreme
         /// Running sample variance that supports both adding and removing values. It keeps the
         /// count, the mean and v, the sum of squared deviations from the mean.
         /// </summary>
-        public struct UB : IAccumulator<double, double>
+        public struct Variance : IAccumulator<double, double>
         {
             int n;
             double mean;
@@ -127,10 +127,10 @@ namespace Extreme
 
         #region decimal
         /// <summary>
-        /// Same algorithm as UB, but the sums are kept in decimal and only the result is converted
+        /// Same algorithm as Variance, but the sums are kept in decimal and only the result is converted
         /// to double.
         /// </summary>
-        public struct VB : IAccumulator<decimal, double>
+        public struct DecimalVariance : IAccumulator<decimal, double>
         {
             int n;
             decimal mean;
@@ -171,10 +171,10 @@ namespace Extreme
 
         #region Generic Data Types
         /// <summary>
-        /// Same algorithm as UB for any type that Operations&lt;A&gt; supports. The count is kept
+        /// Same algorithm as Variance for any type that Operations&lt;A&gt; supports. The count is kept
         /// as an int and converted with FromInt32 at each step.
         /// </summary>
-        public struct WB<A> : IAccumulator<A, double>
+        public struct Variance<A> : IAccumulator<A, double>
         {
             int n;
             A mean;

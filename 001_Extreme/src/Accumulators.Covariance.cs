@@ -7,7 +7,7 @@ using System.Runtime.CompilerServices;
 
 namespace Extreme
 {
-    static partial class DC
+    static partial class Accumulators
     {
 
         #region Covariance
@@ -19,7 +19,7 @@ namespace Extreme
         /// <summary>
         /// Running sample covariance of paired values. v holds the sum of products of deviations.
         /// </summary>
-        public struct QB : IAccumulator2<double, double>, IAccumulator2<double, double, double>
+        public struct Covariance : IAccumulator2<double, double>, IAccumulator2<double, double, double>
         {
             int n;
             double mean1;
@@ -78,9 +78,9 @@ namespace Extreme
         #region decimal
 
         /// <summary>
-        /// Decimal version of QB. Its HasValue requires at least two pairs.
+        /// Decimal version of Covariance. Its HasValue requires at least two pairs.
         /// </summary>
-        public struct RB : IAccumulator2<decimal, double>, IAccumulator2<decimal, decimal, double>
+        public struct DecimalCovariance : IAccumulator2<decimal, double>, IAccumulator2<decimal, decimal, double>
         {
             int n;
             decimal mean1;
@@ -130,10 +130,10 @@ namespace Extreme
         #region Generic Data Types
 
         /// <summary>
-        /// Generic covariance with the same update order as QB. The count is converted with
+        /// Generic covariance with the same update order as Covariance. The count is converted with
         /// FromInt32.
         /// </summary>
-        public struct SB<A> : IAccumulator2<A, A, double>
+        public struct Covariance<A> : IAccumulator2<A, A, double>
         {
             int n;
             A mean1;
