@@ -91,7 +91,7 @@ namespace Extreme {
             T.BeginFill();
             j = 0;
             while (j < m) {
-                T.YF(j, ama.brd[FB(j)] as QO<double>);
+                T.YF(j, ama.brd[FB(j)] as ISparseVector<double>);
                 j++;
             }
             return T;
@@ -167,7 +167,7 @@ namespace Extreme {
                     denseu = dqa();
                 else
                     denseu.SetValue(0);
-                method = basisMatrixLU.SolveSparse(A as QO<double>, denseu.StorageArray, P);
+                method = basisMatrixLU.SolveSparse(A as ISparseVector<double>, denseu.StorageArray, P);
             }
             else {
                 if (denseu == null)
@@ -293,7 +293,7 @@ namespace Extreme {
                     Array.Resize<int>(ref etaIndices, Math.Max(len + num, 2 * etaValues.Length));
                 }
 
-                SU<double> pos = ((QO<double>)x).FE();
+                SparseArray<double> pos = ((ISparseVector<double>)x).FE();
                 Array.Copy(pos.Indexes, pos.Beg, etaIndices, len, num);
                 Array.Copy(pos.Values, pos.Beg, etaValues, len, num);
                 int last = len + num;

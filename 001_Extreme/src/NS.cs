@@ -26,7 +26,7 @@ namespace Extreme {
             var solution = new GS() { index = -1 };
             int n = A.Length;
 
-            QO<double> aSparse = A as QO<double>;
+            ISparseVector<double> aSparse = A as ISparseVector<double>;
             if (!ReferenceEquals(aSparse, null)) {
                 var aS = aSparse.FE();
                 AB(aS.Indexes, aS.Values, w.StorageArray, b.StorageArray, devex, aS.Beg, aS.End, solution);

@@ -169,7 +169,7 @@ namespace Extreme
             // A fresh vector starts at zero, which matters because the sparse solve writes only
             // the positions it reaches.
             DenseVector result = Vector.Create(rightHandSide.Length);
-            SolveSparse((QO<double>)rightHandSide, result);
+            SolveSparse((ISparseVector<double>)rightHandSide, result);
             return result;
         }
         DenseVector ISparseSingularLUDecomposition.Solve(SparseVector rightHandSide, DenseVector solution)
@@ -177,7 +177,7 @@ namespace Extreme
             // The sparse solve writes only the positions it reaches, so stale values must be
             // cleared first.
             solution.SetToZero();
-            var solverIndex = SolveSparse((QO<double>)rightHandSide, solution);
+            var solverIndex = SolveSparse((ISparseVector<double>)rightHandSide, solution);
             // Undoes the column ordering so the solution is returned in the original unknown
             // order.
             ColumnPermutation.ApplyInverse((IList<double>)solution);
@@ -185,7 +185,7 @@ namespace Extreme
         }
 
         /// <include file='Inc/SparseSingularLUDecomposition.xml' path='SparseSingularLUDecomposition/Method[@name="SolveSparse(SparseVector,SparseVector)"]/*' />
-        internal SparseVector SolveSparse(QO<double> rightHandSide, SparseVector solution)
+        internal SparseVector SolveSparse(ISparseVector<double> rightHandSide, SparseVector solution)
         {
             // Scratch arrays sized to the right-hand side; values are stored by position and
             // indices holds the nonzero pattern.
@@ -206,14 +206,14 @@ namespace Extreme
         }
 
         /// <include file='Inc/SparseSingularLUDecomposition.xml' path='SparseSingularLUDecomposition/Method[@name="SolveSparse(ISparseVector)"]/*' />
-        internal int SolveSparse(QO<double> rightHandSide, DenseVector solution)
+        internal int SolveSparse(ISparseVector<double> rightHandSide, DenseVector solution)
         {
             int[] xIndices = new int[solution.Length];
             return SolveSparse(rightHandSide, solution.StorageArray, xIndices);
         }
 
         /// <include file='Inc/SparseSingularLUDecomposition.xml' path='SparseSingularLUDecomposition/Method[@name="SolveSparse(ISparseVector,Double[],Int32[])"]/*' />
-        internal int SolveSparse(QO<double> rightHandSide, double[] solution, int[] indices)
+        internal int SolveSparse(ISparseVector<double> rightHandSide, double[] solution, int[] indices)
         {
             // Factors with threshold 1 only if no decomposition has happened yet; otherwise this
             // call does nothing.

@@ -13,10 +13,10 @@ namespace Extreme
         /// </summary>
         /// <param name="a">The first vector.</param>
         /// <param name="b">The second vector.</param>
-        public static A DotProduct(QO<A> a, QO<A> b)
+        public static A DotProduct(ISparseVector<A> a, ISparseVector<A> b)
         {
-            SU<A> aData = a.FE();
-            SU<A> bData = b.FE();
+            SparseArray<A> aData = a.FE();
+            SparseArray<A> bData = b.FE();
             int vind1 = aData.Beg;
             int vind2 = aData.End;
             int uind1 = bData.Beg;
@@ -80,10 +80,10 @@ namespace Extreme
             return sum;
         }
 
-        private static A DotProductBySearch(QO<A> a, QO<A> b)
+        private static A DotProductBySearch(ISparseVector<A> a, ISparseVector<A> b)
         {
-            SU<A> aData = a.FE();
-            SU<A> bData = b.FE();
+            SparseArray<A> aData = a.FE();
+            SparseArray<A> bData = b.FE();
             A sum = Extreme.Mathematics.Operations<A>.Zero;
 
             int vind2 = aData.End;

@@ -212,7 +212,7 @@ namespace Extreme
             int count = 0;
             foreach (var column in amt.Columns)
             {
-                var mcb = (QO<double>)column;
+                var mcb = (ISparseVector<double>)column;
                 var mcbro = mcb.FE();
                 for (int k = mcbro.Beg; k < mcbro.End; ++k)
                 {
@@ -225,7 +225,7 @@ namespace Extreme
             }
             foreach (var column in amt.Columns)
             {
-                var mcb = (QO<double>)column;
+                var mcb = (ISparseVector<double>)column;
                 var mcbro = mcb.FE();
                 for (int k = mcbro.Beg; k < mcbro.End; ++k)
                 {
@@ -448,15 +448,15 @@ namespace Extreme
             return amv;
         }
 
-        static System.Converter<Extreme.Mathematics.Vector, SU<double>> storageConverter;
+        static System.Converter<Extreme.Mathematics.Vector, SparseArray<double>> storageConverter;
 
-        public SU<double>[] dpw()
+        public SparseArray<double>[] dpw()
         {
             var vecs = Z();
             // The converter is created lazily and shared; two threads building it at once would
             // only create equal copies.
             if (storageConverter == null)
-                storageConverter = new System.Converter<Extreme.Mathematics.Vector, SU<double>>(ToStorage);
+                storageConverter = new System.Converter<Extreme.Mathematics.Vector, SparseArray<double>>(ToStorage);
             return DV.O(vecs, storageConverter.Invoke);
         }
 
@@ -477,9 +477,9 @@ namespace Extreme
             }
         }
 
-        private static SU<double> ToStorage(Extreme.Mathematics.Vector vector)
+        private static SparseArray<double> ToStorage(Extreme.Mathematics.Vector vector)
         {
-            return (vector as QO<double>).FE();
+            return (vector as ISparseVector<double>).FE();
         }
 
         #region Object Model

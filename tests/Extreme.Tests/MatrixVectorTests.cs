@@ -16,12 +16,12 @@ namespace Extreme.Tests
             public void Swap(int i, int j) { var t = Items[i]; Items[i] = Items[j]; Items[j] = t; }
         }
 
-        private sealed class Sparse : QO<double>
+        private sealed class Sparse : ISparseVector<double>
         {
             private readonly int[] indexes;
             private readonly double[] values;
             public Sparse(int[] indexes, double[] values) { this.indexes = indexes; this.values = values; }
-            public SU<double> FE() { return new SU<double>(indexes.Length, indexes, values); }
+            public SparseArray<double> FE() { return new SparseArray<double>(indexes.Length, indexes, values); }
         }
 
         [Fact]
@@ -30,16 +30,16 @@ namespace Extreme.Tests
             // Merge: only indexes 3 and 5 meet, 3*10 + 4*0.5 = 32.
             var a = new Sparse(new[] { 1, 3, 5 }, new double[] { 2, 3, 4 });
             var b = new Sparse(new[] { 0, 3, 5 }, new double[] { 1, 10, 0.5 });
-            Assert.Equal(32.0, TU.DotProduct(a, b));
+            Assert.Equal(32.0, SparseArrayOperations.DotProduct(a, b));
 
             // One entry against thirteen takes the binary search: 2 * 7 = 14, in both orders.
             var single = new Sparse(new[] { 7 }, new double[] { 2 });
             var many = new int[13];
             var manyValues = new double[13];
             for (int i = 0; i < 13; i++) { many[i] = i; manyValues[i] = i; }
-            Assert.Equal(14.0, TU.DotProduct(single, new Sparse(many, manyValues)));
-            Assert.Equal(14.0, TU.DotProduct(new Sparse(many, manyValues), single));
-            Assert.Equal(0.0, TU.DotProduct(new Sparse(new[] { 20 }, new double[] { 2 }), new Sparse(many, manyValues)));
+            Assert.Equal(14.0, SparseArrayOperations.DotProduct(single, new Sparse(many, manyValues)));
+            Assert.Equal(14.0, SparseArrayOperations.DotProduct(new Sparse(many, manyValues), single));
+            Assert.Equal(0.0, SparseArrayOperations.DotProduct(new Sparse(new[] { 20 }, new double[] { 2 }), new Sparse(many, manyValues)));
         }
 
         [Fact]

@@ -64,7 +64,7 @@ namespace Extreme.Tests
             lu.Decompose(1.0);
             var b = Vector.CreateSparse(3, new[] { 0, 1, 2 }, new[] { 2.0, 3.0, 4.0 });
             var x = new double[3];
-            lu.SolveSparse((QO<double>)b, x, new int[3]);
+            lu.SolveSparse((ISparseVector<double>)b, x, new int[3]);
             Assert.Equal(new[] { 1.0, 1.0, 1.0 }, x);
         }
 

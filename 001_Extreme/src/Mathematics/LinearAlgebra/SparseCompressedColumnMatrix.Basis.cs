@@ -6,9 +6,9 @@ namespace Extreme.Mathematics.LinearAlgebra
         /// Writes the stored entries of <paramref name="values"/> as column <paramref name="column"/>
         /// while filling (see <see cref="BeginFill"/>).
         /// </summary>
-        internal void YF(int column, QO<double> values)
+        internal void YF(int column, ISparseVector<double> values)
         {
-            SU<double> storage = values.FE();
+            SparseArray<double> storage = values.FE();
             for (int k = storage.Beg; k < storage.End; k++)
                 SetValueAtFilling(storage.Values[k], storage.Indexes[k], column);
         }

@@ -24,7 +24,7 @@ namespace Extreme.Mathematics.LinearAlgebra
     /// its inputs.</para>
     /// </remarks>
     [System.Diagnostics.DebuggerTypeProxy(typeof(SparseVector.SparseVectorDebugView))]
-    public sealed class SparseVector : Vector, JO<double>, QO<double>
+    public sealed class SparseVector : Vector, JO<double>, ISparseVector<double>
     {
         /// <summary>
         /// Parallel arrays: data[j] is the value stored at position indexes[j]. Only the first
@@ -275,9 +275,9 @@ namespace Extreme.Mathematics.LinearAlgebra
         /// Copies the source's stored entries to the end as they are, with no merging or
         /// reordering, so the caller is responsible for the order afterwards.
         /// </summary>
-        internal void AppendRange(QO<double> source)
+        internal void AppendRange(ISparseVector<double> source)
         {
-            SU<double> storage = source.FE();
+            SparseArray<double> storage = source.FE();
             int newCount = nonZeroCount + storage.Size;
             if (newCount > indexes.Length)
                 Resize(Math.Max(2 * indexes.Length, newCount));
@@ -983,12 +983,12 @@ namespace Extreme.Mathematics.LinearAlgebra
             }
 
             // Check the type of the vector.
-            QO<double> qv = vector as QO<double>;
+            ISparseVector<double> qv = vector as ISparseVector<double>;
             if (qv != null)
             {
                 // When the other operand has sparse storage of its own, it is asked for it, and
                 // its count can shortcut the result.
-                SU<double> qv_storage = qv.FE();
+                SparseArray<double> qv_storage = qv.FE();
                 switch (qv_storage.Size)
                 {
                     case 0:
@@ -1005,7 +1005,7 @@ namespace Extreme.Mathematics.LinearAlgebra
                             return 0;
                 }
                 // Mixed: qv is not sparse and also does not have fast element access
-                return TU.DotProduct(this, qv);
+                return SparseArrayOperations.DotProduct(this, qv);
             }
 
             double[] vectorData = this.data;
@@ -1448,9 +1448,9 @@ namespace Extreme.Mathematics.LinearAlgebra
         /// Exposes the live arrays without copying; the returned storage shares them with this
         /// vector.
         /// </summary>
-        SU<double> QO<double>.FE()
+        SparseArray<double> ISparseVector<double>.FE()
         {
-            return new SU<double>(nonZeroCount, indexes, data);
+            return new SparseArray<double>(nonZeroCount, indexes, data);
         }
 
         #endregion

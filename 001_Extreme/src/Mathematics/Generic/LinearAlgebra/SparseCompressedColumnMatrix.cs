@@ -832,7 +832,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             }
         }
 
-        internal QO<T> GetColumnJoint(int column)
+        internal ISparseVector<T> GetColumnJoint(int column)
         {
             if (column < 0 || column >= ColumnCount)
                 throw new ArgumentOutOfRangeException("column");
@@ -2306,7 +2306,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             lastColumn = column;
         }
 
-        internal void SetValues(int column, QO<T> vector)
+        internal void SetValues(int column, ISparseVector<T> vector)
         {
             // Like WriteValue, this requires column at least lastColumn and room in the arrays
             // from pointerB[column] onward. No capacity check is done here.
@@ -3437,7 +3437,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// stays valid after inserts shift the column.
         /// </summary>
         [System.Diagnostics.DebuggerTypeProxy(typeof(Vector<>.DebugView))]
-        private sealed class SparseColumn : Vector<T>, QO<T>, JO<T>
+        private sealed class SparseColumn : Vector<T>, ISparseVector<T>, JO<T>
         {
             private SparseCompressedColumnMatrix<T> matrix;
             private int column;
@@ -3620,7 +3620,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                     case 1:
                         return Operations<T>.Multiply.Invoke(values[start], vector.GetValue(rows[start]));
                     default:
-                        var sparse = vector as QO<T>;
+                        var sparse = vector as ISparseVector<T>;
                         if (!ReferenceEquals(sparse, null))
                             return SparseVectorDotProduct<T>.DotProduct(this, sparse);
 
@@ -3784,9 +3784,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                 }
             }
 
-            SU<T> QO<T>.FE()
+            SparseArray<T> ISparseVector<T>.FE()
             {
-                return new SU<T>(
+                return new SparseArray<T>(
                     matrix.pointerE[column] - matrix.pointerB[column],
                     new Array1D<int>(matrix.rows, matrix.pointerB[column]),
                     matrix.values);

@@ -197,7 +197,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // The dense result has the length of the right-hand side, which assumes a square
             // matrix.
             var result = Vector<A>.Create(rightHandSide.Length);
-            var actualLength = this.SolveSparse((QO<A>)rightHandSide, result);
+            var actualLength = this.SolveSparse((ISparseVector<A>)rightHandSide, result);
             return result;
         }
 
@@ -209,7 +209,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// <param name="result">The destination vector.</param>
         /// <returns>The solution of the linear system.</returns>
 
-        internal SparseVector<A> SolveSparse(QO<A> rightHandSide, SparseVector<A> result)
+        internal SparseVector<A> SolveSparse(ISparseVector<A> rightHandSide, SparseVector<A> result)
         {
             var values = new A[((Mathematics.Generic.Vector<A>)rightHandSide).Length];
             var indices = new int[values.Length];
@@ -229,7 +229,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             return result;
         }
 
-        internal int SolveSparse(QO<A> rightHandSide, Mathematics.Generic.LinearAlgebra.DenseVector<A> result)
+        internal int SolveSparse(ISparseVector<A> rightHandSide, Mathematics.Generic.LinearAlgebra.DenseVector<A> result)
         {
             var indices = new int[result.Length];
             return this.SolveSparse(rightHandSide, result.Storage.Values, indices);
@@ -239,7 +239,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// Fills values at permuted row positions and returns how many entries of indices are
         /// valid; values must start zeroed at the positions the solve reaches.
         /// </summary>
-        internal int SolveSparse(QO<A> rightHandSide, A[] values, int[] indices)
+        internal int SolveSparse(ISparseVector<A> rightHandSide, A[] values, int[] indices)
         {
             // Factors with threshold one on first use; a matrix already factored keeps its earlier
             // threshold.

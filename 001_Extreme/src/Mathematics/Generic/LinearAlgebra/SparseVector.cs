@@ -13,7 +13,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 	/// </summary>
 	/// <typeparam name="T">Type of the components of the vector.</typeparam>
 	[DebuggerTypeProxy(typeof(SparseVector<>.DebugView))]
-	public sealed class SparseVector<T> : Vector<T>, QO<T>, JO<T>
+	public sealed class SparseVector<T> : Vector<T>, ISparseVector<T>, JO<T>
 	{
 		#region Private fields
 
@@ -227,7 +227,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 		/// The result stays sorted only if all of the incoming indexes are greater than the
 		/// existing ones.
 		/// </summary>
-		internal void YF(QO<T> vector)
+		internal void YF(ISparseVector<T> vector)
 		{
 			var slice = vector.FE();
 
@@ -939,7 +939,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 				case 1: return Operations<T>.Multiply(storedValues[0], vector.GetValue(storedIndexes[0]));
 			}
 
-			var rvec = vector as QO<T>;
+			var rvec = vector as ISparseVector<T>;
 			if (rvec != null)
 			{
 				var rslice = rvec.FE();
@@ -956,7 +956,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
 				// If the second vector is sparse and contains a different amount
 				// of entries, let the sparse dot product class deal with it.
-				return SparseVectorDotProduct<T>.DotProduct(this, (QO<T>)vector);
+				return SparseVectorDotProduct<T>.DotProduct(this, (ISparseVector<T>)vector);
 			}
 
 			// If the other vector is a dense vector, call out to optimized kernels
@@ -1381,9 +1381,9 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			}
 		}
 
-		SU<T> QO<T>.FE()
+		SparseArray<T> ISparseVector<T>.FE()
 		{
-			return new SU<T>(storedCount, storedIndexes, storedValues);
+			return new SparseArray<T>(storedCount, storedIndexes, storedValues);
 		}
 
 		/// <summary>

@@ -7,7 +7,7 @@ using Collections;
 /// Sparse unit array.
 /// </summary>
 /// <typeparam name="A">The type of elements of the array.</typeparam>
-internal struct SU<A>
+internal struct SparseArray<A>
 {
   private readonly int size;
   private readonly Array1D<int> indexes;
@@ -19,7 +19,7 @@ internal struct SU<A>
   /// <param name="size">The number of non-zero items.</param>
   /// <param name="indexes">The item indexes.</param>
   /// <param name="values">The item values.</param>
-  public SU(int size, Array1D<int> indexes, A[] values)
+  public SparseArray(int size, Array1D<int> indexes, A[] values)
   {
     this.size = size;
     this.indexes = indexes;

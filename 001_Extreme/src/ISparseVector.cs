@@ -3,11 +3,11 @@ namespace Extreme
     /// <summary>
     /// A vector that keeps only some of its entries: gives its stored indexes and values.
     /// </summary>
-    internal interface QO<A>
+    internal interface ISparseVector<A>
     {
         /// <summary>
         /// The stored entries, sharing the vector's arrays.
         /// </summary>
-        SU<A> FE();
+        SparseArray<A> FE();
     }
 }

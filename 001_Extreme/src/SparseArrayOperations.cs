@@ -5,7 +5,7 @@ using Extreme.Collections;
 /// <summary>
 /// Operations on sparse unit arrays.
 /// </summary>
-internal static class TU
+internal static class SparseArrayOperations
 {
   /// <summary>
   /// Returns the dot product of two vectors.
@@ -13,7 +13,7 @@ internal static class TU
   /// <param name="a">The first vector.</param>
   /// <param name="b">The second vector.</param>
   /// <returns>The dot product.</returns>
-  public static double DotProduct(QO<double> a, QO<double> b)
+  public static double DotProduct(ISparseVector<double> a, ISparseVector<double> b)
   {
     var aa = a.FE();
     var bb = b.FE();
@@ -80,7 +80,7 @@ internal static class TU
     }
   }
 
-  private static double DotProductInner(QO<double> a, QO<double> b)
+  private static double DotProductInner(ISparseVector<double> a, ISparseVector<double> b)
   {
     var aa = a.FE();
     var bb = b.FE();
