@@ -117,11 +117,11 @@ namespace Extreme
                 return double.NaN;
             }
             // Before a borrowed optimizer goes back to the pool, its model is released and
-            // replaced with QR.Z.
+            // replaced with EmptyLinearProgram.Instance.
             if (!optimizer.bql)
             {
                 optimizer.get_Basis().KB();
-                optimizer.set_O(QR.Z);
+                optimizer.set_O(EmptyLinearProgram.Instance);
                 optimizer.bql = true;
             }
             optimizerPool.O(optimizer);

@@ -18,18 +18,18 @@ namespace Extreme
         #region double
 
         /// <summary>
-        /// Holds its running state as a YD&lt;double&gt; built from five zeros by Reset; HasValue
+        /// Holds its running state as a RunningMoments&lt;double&gt; built from five zeros by Reset; HasValue
         /// reads only its n field.
         /// </summary>
-        public struct Moments : IAccumulator<double, YD<double>>
+        public struct Moments : IAccumulator<double, RunningMoments<double>>
         {
-            YD<double> _value;
+            RunningMoments<double> _value;
             public void Reset()
             {
-                _value = new YD<double>(0,0,0,0,0);
+                _value = new RunningMoments<double>(0,0,0,0,0);
             }
 
-            public YD<double> CurrentValue
+            public RunningMoments<double> CurrentValue
             {
                 get { return _value; }
             }

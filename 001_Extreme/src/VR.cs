@@ -10,7 +10,7 @@ namespace Extreme
     internal class VR : UR
     {
 
-        WG<double, int> ratioQueue;
+        PriorityQueue<double, int> ratioQueue;
 
         List<int> candidates = new List<int>();
 
@@ -140,10 +140,10 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
             // later calls.
             if (object.ReferenceEquals(ratioQueue, null))
             {
-                ratioQueue = new WG<double, int>(normalVector.NonzeroCount);
+                ratioQueue = new PriorityQueue<double, int>(normalVector.NonzeroCount);
             }
             // Collect the ones that could possibly be zero.
-            ratioQueue.V();
+            ratioQueue.Clear();
             foreach (var pair in normalVector.NonzeroComponents)
             {
                 int basicIndex = pair.Index;
@@ -171,14 +171,14 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
                     r = (dualVector.GetValue(basicIndex) + tolerance) / coefficient;
                 }
 
-                ratioQueue.V(r, basicIndex);
+                ratioQueue.Enqueue(r, basicIndex);
                 maxRatio = Math.Min(maxRatio, r);
             }
 
             // Exhaust all elements that could possibly be zero.
-            while (ratioQueue.get_Z() > 0 && residual >= 0.0)
+            while (ratioQueue.get_Count() > 0 && residual >= 0.0)
             {
-                var pair = ratioQueue.dmj();
+                var pair = ratioQueue.Dequeue();
                 leaving = pair.Value;
                 // For example, a range of 4 with coefficient -0.5 lowers the residual by 2.
                 residual -= (amg.brh[leaving] - amg.brg[leaving]) * Math.Abs(normalVector.GetValue(leaving));

@@ -62,7 +62,7 @@ public class SampleHypothesisTestTests
     public void RanksAverageTiesAndCountTheTieCorrection()
     {
         double tieCorrection;
-        double[] ranks = Extreme.DW.O(new double[] { 3, 1, 4, 1, 5 }, RankTiebreaker.Average, 0, out tieCorrection);
+        double[] ranks = Extreme.Ranking.O(new double[] { 3, 1, 4, 1, 5 }, RankTiebreaker.Average, 0, out tieCorrection);
         Assert.Equal(new double[] { 3, 1.5, 4, 1.5, 5 }, ranks);
         Assert.Equal(6.0, tieCorrection);
     }

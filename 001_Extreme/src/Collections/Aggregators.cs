@@ -1258,8 +1258,8 @@ namespace Extreme.Collections
 
         private class SkewnessImpl : AggregatorGroup<double>
         {
-            private static Func<YD<double>, double> _fv1;
-            private static Func<YD<double>, double> _fv3;
+            private static Func<RunningMoments<double>, double> _fv1;
+            private static Func<RunningMoments<double>, double> _fv3;
 
             public SkewnessImpl() : base("Variance")
             {
@@ -1277,23 +1277,23 @@ namespace Extreme.Collections
                             // The delegate is cached in a static field. Concurrent first calls may
                             // each build one, but they are equivalent, so whichever is stored last
                             // is used.
-                            Func<YD<double>, double> f =
+                            Func<RunningMoments<double>, double> f =
                                 a => a.Z*Math.Sqrt(a.O/Elementary.Pow(a.V, 3));
                             _fv1 = f;
                         }
                         // Integer input is handled by wrapping the double-based accumulator, so
                         // the statistics are computed in double.
-                        aggregator = new DelegateAggregator<int, double, YD<double>,
-                            Int32ToDoubleAccumulator<YD<double>, Accumulators.Moments>>(_fv1);
+                        aggregator = new DelegateAggregator<int, double, RunningMoments<double>,
+                            Int32ToDoubleAccumulator<RunningMoments<double>, Accumulators.Moments>>(_fv1);
                         break;
                     case TypeCode.Double:
                         if (_fv3 == null)
                         {
-                            Func<YD<double>, double> f =
+                            Func<RunningMoments<double>, double> f =
                                 a => a.Z*Math.Sqrt(a.O/Elementary.Pow(a.V, 3));
                             _fv3 = f;
                         }
-                        aggregator = new DelegateAggregator<double, double, YD<double>,
+                        aggregator = new DelegateAggregator<double, double, RunningMoments<double>,
                             Accumulators.Moments>(_fv3);
                         break;
                     default:
@@ -1310,8 +1310,8 @@ namespace Extreme.Collections
 
         private class KurtosisImpl : AggregatorGroup<double>
         {
-            private static Func<YD<double>, double> _fv1;
-            private static Func<YD<double>, double> _fv3;
+            private static Func<RunningMoments<double>, double> _fv1;
+            private static Func<RunningMoments<double>, double> _fv3;
 
             public KurtosisImpl() : base("Variance")
             {
@@ -1328,23 +1328,23 @@ namespace Extreme.Collections
                         {
                             // The formula subtracts 3 at the end, so data for which the ratio
                             // O*AB/V^2 equals 3 yields 0.
-                            Func<YD<double>, double> f =
+                            Func<RunningMoments<double>, double> f =
                                 a => a.O*a.AB/(a.V*a.V) - 3;
                             _fv1 = f;
                         }
                         // As with skewness, integers reuse the double accumulator through a
                         // wrapper.
-                        aggregator = new DelegateAggregator<int, double, YD<double>,
-                            Int32ToDoubleAccumulator<YD<double>, Accumulators.Moments>>(_fv1);
+                        aggregator = new DelegateAggregator<int, double, RunningMoments<double>,
+                            Int32ToDoubleAccumulator<RunningMoments<double>, Accumulators.Moments>>(_fv1);
                         break;
                     case TypeCode.Double:
                         if (_fv3 == null)
                         {
-                            Func<YD<double>, double> f =
+                            Func<RunningMoments<double>, double> f =
                                 a => a.O*a.AB/(a.V*a.V) - 3;
                             _fv3 = f;
                         }
-                        aggregator = new DelegateAggregator<double, double, YD<double>,
+                        aggregator = new DelegateAggregator<double, double, RunningMoments<double>,
                             Accumulators.Moments>(_fv3);
                         break;
                     default:
@@ -2219,7 +2219,7 @@ namespace Extreme.Collections
                     // The vector is passed as an IList<double> together with the stored
                     // probability. Median, FirstQuartile and ThirdQuartile are this aggregator
                     // with 0.5, 0.25 and 0.75.
-                    result = GL.O((IList<double>) values, _probability);
+                    result = Quantiles.O((IList<double>) values, _probability);
                     return true;
                 }
 
@@ -2246,7 +2246,7 @@ namespace Extreme.Collections
                         result = double.NaN;
                         return false;
                     }
-                    result = GL.O((IList<int>) values, _probability);
+                    result = Quantiles.O((IList<int>) values, _probability);
                     return true;
                 }
 
@@ -2273,7 +2273,7 @@ namespace Extreme.Collections
                         result = ElementType<DateTime>.MissingValue;
                         return false;
                     }
-                    result = GL.O((IList<DateTime>) values, _probability);
+                    result = Quantiles.O((IList<DateTime>) values, _probability);
                     return true;
                 }
             }

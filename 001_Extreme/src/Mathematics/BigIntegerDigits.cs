@@ -4,7 +4,7 @@ using System.Text;
 namespace Extreme.Mathematics
 {
     /// <summary>
-    /// Writes the digits of a <see cref="BigInteger"/>, as the number formatting of RH reads them.
+    /// Writes the digits of a <see cref="BigInteger"/>, as the number formatting of BigIntegerFormatting reads them.
     /// </summary>
     internal static class BigIntegerDigits
     {

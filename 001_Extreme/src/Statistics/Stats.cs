@@ -4215,7 +4215,7 @@ namespace Extreme.Statistics
             // Ranking works on a clone, so the caller's array is left as passed.
             data = (double[])data.Clone();
             double size;
-            double[] result = DW.O(data, tiebreaker, tolerance, out size);
+            double[] result = Ranking.O(data, tiebreaker, tolerance, out size);
             return result;
         }
 
@@ -4253,7 +4253,7 @@ namespace Extreme.Statistics
 
             data = (DateTime[])data.Clone();
             // Two dates within the given tolerance of each other count as tied.
-            double[] result = DW.O(data, tiebreaker, (x, y) => x - y <= tolerance);
+            double[] result = Ranking.O(data, tiebreaker, (x, y) => x - y <= tolerance);
             return result;
         }
 
@@ -4293,7 +4293,7 @@ namespace Extreme.Statistics
             // ToArray gives a separate array for ranking, so the vector is not touched.
             double[] dataArray = data.ToArray();
             double size;
-            double[] result = DW.O(dataArray, tiebreaker, tolerance, out size);
+            double[] result = Ranking.O(dataArray, tiebreaker, tolerance, out size);
             return Vector.Create(result, true);
         }
 

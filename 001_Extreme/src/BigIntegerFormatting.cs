@@ -9,7 +9,7 @@ namespace Extreme
     /// <summary>
     /// Text-formatting helpers that format BigInteger values using a culture's NumberFormatInfo.
     /// </summary>
-    static class RH
+    static class BigIntegerFormatting
     {
         /// <summary>
         /// A format string counts as standard only when it is a single ASCII letter followed only

@@ -5,7 +5,7 @@ using Extreme.Mathematics;
 
 namespace Extreme
 {
-    internal static class GL
+    internal static class Quantiles
     {
         private static double alphap = 0.4;
         private static double betap = 0.4;

@@ -3,8 +3,8 @@ namespace Extreme
     /// <summary>
     /// The empty linear program a simplex method holds when it has no program of its own.
     /// </summary>
-    internal static class QR
+    internal static class EmptyLinearProgram
     {
-        internal static readonly WR Z = new WR(0, 0, new double[0], new double[0], new double[0]);
+        internal static readonly WR Instance = new WR(0, 0, new double[0], new double[0], new double[0]);
     }
 }

@@ -7,7 +7,7 @@ namespace Extreme
     /// Ranks of data: rank 1 for the smallest value, with a tie-breaking rule for values that
     /// count as equal. A NaN keeps the rank NaN.
     /// </summary>
-    internal static class DW
+    internal static class Ranking
     {
         /// <summary>
         /// Ranks <paramref name="data"/>, counting two values as tied when they differ by at most

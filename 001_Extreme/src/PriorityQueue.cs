@@ -6,24 +6,24 @@ namespace Extreme
     /// <summary>
     /// A priority queue (binary heap) that hands out its entries smallest key first.
     /// </summary>
-    internal class WG<TKey, TValue> where TKey : IComparable<TKey>
+    internal class PriorityQueue<TKey, TValue> where TKey : IComparable<TKey>
     {
         KeyValuePair<TKey, TValue>[] heap;
         int count;
 
-        public WG(int capacity)
+        public PriorityQueue(int capacity)
         {
             heap = new KeyValuePair<TKey, TValue>[Math.Max(capacity, 4)];
         }
 
         /// <summary>Empties the queue.</summary>
-        public void V()
+        public void Clear()
         {
             count = 0;
         }
 
         /// <summary>Adds an entry.</summary>
-        public void V(TKey key, TValue value)
+        public void Enqueue(TKey key, TValue value)
         {
             if (count == heap.Length)
                 Array.Resize(ref heap, 2 * heap.Length);
@@ -41,13 +41,13 @@ namespace Extreme
         }
 
         /// <summary>The number of entries.</summary>
-        public int get_Z()
+        public int get_Count()
         {
             return count;
         }
 
         /// <summary>Removes and returns the entry with the smallest key.</summary>
-        public KeyValuePair<TKey, TValue> dmj()
+        public KeyValuePair<TKey, TValue> Dequeue()
         {
             if (count == 0)
                 throw new InvalidOperationException();

@@ -5,12 +5,12 @@ using Extreme.Mathematics.Generic.LinearAlgebra.Implementation;
 
 namespace Extreme
 {
-	class YN : GenericBlas<decimal>
+	class DecimalBlas : GenericBlas<decimal>
 	{
 		private const decimal Gam = 4096.0m;
 		private const decimal GamSquared = 16777216.0m;
 
-		public YN()
+		public DecimalBlas()
 		{
 
 		}

@@ -8,7 +8,7 @@ namespace Extreme
     /// count in the value type, so that the skewness is Z * Sqrt(O / V^3) and the kurtosis
     /// O * AB / V^2 - 3.
     /// </summary>
-    internal struct YD<T>
+    internal struct RunningMoments<T>
     {
         public int n;
         public T Mean;
@@ -16,7 +16,7 @@ namespace Extreme
         public T Z;
         public T AB;
 
-        public YD(int n, T mean, T v, T z, T ab)
+        public RunningMoments(int n, T mean, T v, T z, T ab)
         {
             this.n = n;
             this.Mean = mean;
