@@ -3,14 +3,14 @@ namespace Extreme {
     using Extreme.Mathematics;
     using Extreme.Mathematics.LinearAlgebra;
 
-    class OS : UR {
-        public OS(IAB linearProgram) : base(linearProgram) { }
+    class OS : RatioTest {
+        public OS(RevisedSimplex linearProgram) : base(linearProgram) { }
 
         /// <summary>
         /// Bound-flip ratio test: returns the row whose step limit is tighter than the variable's
         /// own range, or -1 if flipping to the other bound is the binding move.
         /// </summary>
-        public override int V(TR basis, int i, out OR newState) {
+        public override int V(SimplexBasis basis, int i, out OR newState) {
             int rowWithMinimumUpperBound = -1;
             var rowCount = basis.get_FB();
 
@@ -39,7 +39,7 @@ namespace Extreme {
         /// Dual ratio test over the nonzeros of the pivot row. Columns at a bound whose slope has
         /// the wrong sign, or is below 1e-7, cannot limit the step.
         /// </summary>
-        public override int Z(TR basis, OR orientation, double tolerance, DenseVector B, SparseVector A, out double minUpper) {
+        public override int Z(SimplexBasis basis, OR orientation, double tolerance, DenseVector B, SparseVector A, out double minUpper) {
             OR[] states = ((SR)basis).O;
             int rowWithMinimumIneligibility = -1;
             double sigma = orientation == OR.BB ? 1 : -1;

@@ -77,7 +77,7 @@ namespace Extreme.Tests
             qp.AddVariable("x", -4);
             qp.AddVariable("y", -2);
             qp.AddLinearConstraint("c", Vector.Create(1.0, 1.0), ConstraintType.LessThanOrEqual, 2);
-            var active = new TS(new QuadraticProgramData(qp));
+            var active = new ActiveSet(new QuadraticProgramData(qp));
             active.Init(Vector.Create(0.0, 0.0), Vector.Create(1.0, -2.0));
             Assert.Equal(1, active.ActiveCount);
             Assert.False(active.GreaterThanBound(0));

@@ -66,7 +66,7 @@ namespace Extreme.Tests
             qp.AddVariable("x", -4);
             qp.AddVariable("y", -2);
             qp.AddLinearConstraint("c", Vector.Create(1.0, 1.0), ConstraintType.LessThanOrEqual, 2);
-            var solver = new VS(qp);
+            var solver = new DualActiveSetQuadraticProgramSolver(qp);
             solver.BB();
             var report = (OptimizationSolutionReport)solver.SolutionReport;
             Assert.Equal(OptimizationModelStatus.Optimal, report.ModelStatus);

@@ -153,7 +153,7 @@ namespace Extreme.Mathematics.Optimization
             status = new PresolveAnalyzer(model, postsolve).Analyze();
             if (status == OptimizationModelStatus.Unknown)
             {
-                IAB simplex = new IAB();
+                RevisedSimplex simplex = new RevisedSimplex();
                 simplex.set_O(model);
                 status = simplex.dtd();
                 if (status == OptimizationModelStatus.Optimal)

@@ -2,7 +2,7 @@ namespace Extreme.Mathematics.Optimization
 {
     /// <summary>
     /// A quadratic program: a linear program whose objective also has the quadratic term
-    /// 1/2 x'Qx. The QP solvers (VS) take it; <see cref="LinearProgram.Solve"/> does not see Q.
+    /// 1/2 x'Qx. The QP solvers (DualActiveSetQuadraticProgramSolver) take it; <see cref="LinearProgram.Solve"/> does not see Q.
     /// </summary>
     internal class QuadraticProgram : LinearProgram
     {

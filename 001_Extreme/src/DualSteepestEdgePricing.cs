@@ -5,14 +5,14 @@ namespace Extreme {
     /// <summary>
     /// Dual steepest-edge pricing: a row's infeasibility is squared and divided by its edge weight.
     /// </summary>
-    class NS : HS {
+    class DualSteepestEdgePricing : Pricing {
         const int SMALLVECCOUNT = 6000;
         double[] deweights;
 
 
-        public NS() { }
+        public DualSteepestEdgePricing() { }
 
-        public override void O(TR basis) {
+        public override void O(SimplexBasis basis) {
             // The weights array is taken by reference, so updates made by the basis are seen
             // without copying.
             deweights = basis.get_DualWeights().StorageArray;
@@ -61,7 +61,7 @@ namespace Extreme {
             }
         }
 
-        private void AB(double[] A, double[] w, double[] cb, bool devex, int j, int n, HS.GS solution) {
+        private void AB(double[] A, double[] w, double[] cb, bool devex, int j, int n, Pricing.GS solution) {
             // Overflows can occur if A[j] is large and w[j] is huge.
             // Overflows also occur if A[j] is close to zero, since
             // then the values of alpha will be near epsilon.               

@@ -11,7 +11,7 @@ namespace Extreme {
 	/// Dual active set algorithm for convex quadratic programming problems
 	/// with linear constraints and bounds.
 	/// </summary>
-	internal class VS : ManagedIterativeAlgorithm<Vector> {
+	internal class DualActiveSetQuadraticProgramSolver : ManagedIterativeAlgorithm<Vector> {
 		/// <summary>
 		/// Index layout used throughout: 1..MNNLS are general constraints with the first MA being
 		/// equalities, MNNLS+1..MC are lower bounds and MC+1..MC+N are upper bounds.
@@ -63,11 +63,11 @@ namespace Extreme {
 		/// <summary>
 		/// Initializes a new instance of <see cref="VS" />.
 		/// </summary>
-		public VS(QuadraticProgram problem) {
+		public DualActiveSetQuadraticProgramSolver(QuadraticProgram problem) {
 			this.problem = new QuadraticProgramData(problem);
 		}
 
-		internal VS(QuadraticProgramData problem) {
+		internal DualActiveSetQuadraticProgramSolver(QuadraticProgramData problem) {
 			this.problem = problem;
 		}
 

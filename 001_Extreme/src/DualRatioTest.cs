@@ -7,7 +7,7 @@ namespace Extreme
     /// Chooses the leaving variable for dual simplex iterations, with a bound-flipping ratio test
     /// when that option is set.
     /// </summary>
-    internal class VR : UR
+    internal class DualRatioTest : RatioTest
     {
 
         PriorityQueue<double, int> ratioQueue;
@@ -15,7 +15,7 @@ namespace Extreme
         List<int> candidates = new List<int>();
 
 
-        public VR(IAB pool)
+        public DualRatioTest(RevisedSimplex pool)
             : base(pool)
         {
         }
@@ -33,7 +33,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
         /// second picks the largest pivot among entries whose unshifted ratio does not exceed that
         /// minimum.
         /// </summary>
-        public override int V(TR state, int normalIndex, out OR nonbasicStatus)
+        public override int V(SimplexBasis state, int normalIndex, out OR nonbasicStatus)
         {
             int indexOfBasicVariableToLeave = -1;
             int count = state.get_FB();
@@ -111,7 +111,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
         /// the leaving index.
         /// </summary>
         public int AB(
-        TR state,
+        SimplexBasis state,
         OR variableBound,
         double residual,
         Extreme.Mathematics.LinearAlgebra.DenseVector dualVector,
@@ -200,7 +200,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
         /// column index, not a position in the sparse storage.
         /// </summary>
         public override int Z(
-            TR state,
+            SimplexBasis state,
             OR variableBound,
             double residual,
             Extreme.Mathematics.LinearAlgebra.DenseVector dualVector,

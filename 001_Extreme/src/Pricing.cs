@@ -4,13 +4,13 @@ namespace Extreme {
     using Extreme.Mathematics;
     using Extreme.Mathematics.LinearAlgebra;
 
-    class HS {
+    class Pricing {
 
         double AbsoluteTolerance = 1e-7;
         bool[] marked;
         bool resetMarked;
 
-        public HS() { }
+        public Pricing() { }
 
         public double Tolerance {
             get { return AbsoluteTolerance; }
@@ -20,7 +20,7 @@ namespace Extreme {
             }
         }
 
-        public virtual void O(TR basis) {
+        public virtual void O(SimplexBasis basis) {
         }
 
         /// <summary>
@@ -28,7 +28,7 @@ namespace Extreme {
         /// when none passes the tolerance. On return, value holds the negated magnitude for a
         /// column at its lower bound and the positive magnitude for one at its upper bound.
         /// </summary>
-        public virtual int V(TR basis, DenseVector u, bool devex, out double value) {
+        public virtual int V(SimplexBasis basis, DenseVector u, bool devex, out double value) {
             int index = -1;
             value = double.MaxValue;
             OR[] states = ((SR)basis).O;

@@ -11,7 +11,7 @@ namespace Extreme {
     /// Basis held as a sparse LU factorization plus an eta file of product-form updates. It is
     /// refactorized once the eta file exceeds its limit.
     /// </summary>
-    class MS : TR {
+    class SparseLUBasis : SimplexBasis {
         int averageNumberOfNonZerosPerColumn;
         SparseSingularLUDecomposition basisMatrixLU;
         SparseCompressedColumnMatrix basisMatrix;
@@ -22,12 +22,12 @@ namespace Extreme {
         DenseVector luU;
         int[] P;
 
-        public MS(IAB linearProgram) : base(linearProgram) {
+        public SparseLUBasis(RevisedSimplex linearProgram) : base(linearProgram) {
             luU = null;
             P = new int[linearProgram.get_O()];
         }
 
-        public override void O(TR oldBasis) {
+        public override void O(SimplexBasis oldBasis) {
             base.O(oldBasis);
 
             P = new int[oldBasis.get_FB()];

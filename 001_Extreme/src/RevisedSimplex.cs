@@ -14,7 +14,7 @@ namespace Extreme
     /// for; a missing bound is replaced by a distant artificial one); costs shifted on the way are
     /// restored at the end and the primal simplex finishes from there.
     /// </summary>
-    internal class IAB
+    internal class RevisedSimplex
     {
         const double ArtificialBound = 1e7;
         const double PrimalTolerance = 1e-9;
@@ -26,9 +26,9 @@ namespace Extreme
         double[] cost, originalLower, originalUpper;
         DenseVector reducedCosts;
         OR[] states;
-        TR basis;
-        HS pricing;
-        UR ratioTest;
+        SimplexBasis basis;
+        Pricing pricing;
+        RatioTest ratioTest;
         bool skipDualCheck, costsShifted;
         OptimizationSolutionReport report;
 
@@ -47,9 +47,9 @@ namespace Extreme
         internal DenseVector brl, brs, brt;
 
         /// <summary>A simplex method with the same settings, for another program.</summary>
-        public IAB O()
+        public RevisedSimplex O()
         {
-            IAB copy = new IAB();
+            RevisedSimplex copy = new RevisedSimplex();
             copy.bsm = bsm;
             return copy;
         }
@@ -61,7 +61,7 @@ namespace Extreme
         }
 
         /// <summary>The current basis.</summary>
-        public TR get_Basis()
+        public SimplexBasis get_Basis()
         {
             return basis;
         }
@@ -176,10 +176,10 @@ namespace Extreme
                     states[j] = OR.AB;
                 }
             }
-            basis = new MS(this);
+            basis = new SparseLUBasis(this);
             basis.SetSlackBasis(states);
-            pricing = new HS();
-            ratioTest = new VR(this);
+            pricing = new Pricing();
+            ratioTest = new DualRatioTest(this);
 
             OptimizationModelStatus status = DualSimplex();
             if (status == OptimizationModelStatus.Optimal && costsShifted)

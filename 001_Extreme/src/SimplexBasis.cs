@@ -10,16 +10,16 @@ namespace Extreme
     /// transpose (BTRAN, CB), updated column by column (EB) and refactorized when the updates
     /// reach their limit.
     /// </summary>
-    internal abstract class TR : SR
+    internal abstract class SimplexBasis : SR
     {
         /// <summary>The simplex method that owns the basis.</summary>
-        protected IAB ama;
+        protected RevisedSimplex ama;
         int[] head;
         DenseVector weights;
         int updateCount, updateLimit = 100;
         bool stale = true;
 
-        protected TR(IAB linearProgram)
+        protected SimplexBasis(RevisedSimplex linearProgram)
         {
             ama = linearProgram;
             int m = linearProgram.get_O();
@@ -30,7 +30,7 @@ namespace Extreme
         /// <summary>
         /// Takes over the basic variables, states and weights of another basis.
         /// </summary>
-        public virtual void O(TR oldBasis)
+        public virtual void O(SimplexBasis oldBasis)
         {
             head = (int[])oldBasis.head.Clone();
             ((SR)this).O = (OR[])((SR)oldBasis).O.Clone();

@@ -6,16 +6,16 @@ namespace Extreme
     /// The ratio tests of the simplex method: the primal one picks the basic variable that leaves
     /// when a column enters, the dual one the column that enters when a row leaves.
     /// </summary>
-    internal abstract class UR
+    internal abstract class RatioTest
     {
         /// <summary>The simplex method whose vectors the tests read.</summary>
-        protected IAB amg;
+        protected RevisedSimplex amg;
         /// <summary>The smallest pivot used, and the absolute widening of the bounds.</summary>
         protected double amh = 1e-9;
         /// <summary>The widening of the bounds relative to their size.</summary>
         protected double ami = 1e-9;
 
-        protected UR(IAB linearProgram)
+        protected RatioTest(RevisedSimplex linearProgram)
         {
             amg = linearProgram;
         }
@@ -25,13 +25,13 @@ namespace Extreme
         /// the program's brm): the position of the leaving basic variable, or -1 when the column
         /// reaches its other bound first.
         /// </summary>
-        public abstract int V(TR basis, int i, out OR newState);
+        public abstract int V(SimplexBasis basis, int i, out OR newState);
 
         /// <summary>
         /// Dual ratio test for a row leaving towards bound <paramref name="orientation"/>: the
         /// entering column, -1 when none limits the dual step (the program is infeasible), -2 on
         /// reduced costs of the wrong sign; <paramref name="ratio"/> is the dual step.
         /// </summary>
-        public abstract int Z(TR basis, OR orientation, double residual, DenseVector reducedCosts, SparseVector pivotRow, out double ratio);
+        public abstract int Z(SimplexBasis basis, OR orientation, double residual, DenseVector reducedCosts, SparseVector pivotRow, out double ratio);
     }
 }

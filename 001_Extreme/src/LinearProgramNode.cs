@@ -6,14 +6,14 @@ using Extreme.Mathematics.Optimization;
 
 namespace Extreme
 {
-    internal class AS : HH, IComparable<AS>
+    internal class LinearProgramNode : BranchAndBoundNode, IComparable<LinearProgramNode>
     {
         #region Private fields
 
         bool upBranch;
         int branchIndex, fractionalCount;
 
-        YR optimizerPool;
+        FactorizationPool optimizerPool;
         internal WR ano;
 
         KS solution;
@@ -22,7 +22,7 @@ namespace Extreme
 
         #region Constructors
 
-        public AS(YR pool, WR model)
+        public LinearProgramNode(FactorizationPool pool, WR model)
             : base(0, double.NegativeInfinity)
         {
             optimizerPool = pool;
@@ -32,7 +32,7 @@ namespace Extreme
             this.upBranch = false;
         }
 
-        public AS(AS parent, int depth, int count, int index, bool up)
+        public LinearProgramNode(LinearProgramNode parent, int depth, int count, int index, bool up)
             : base(depth, parent.solution.OptimalValue)
         {
             optimizerPool = parent.optimizerPool;
@@ -105,7 +105,7 @@ namespace Extreme
                 solution = null;
                 return double.NaN;
             }
-            IAB optimizer = optimizerPool.O();
+            RevisedSimplex optimizer = optimizerPool.O();
             optimizer.set_O(ano);
             try
             {
@@ -147,31 +147,31 @@ namespace Extreme
             get { return solution != null && solution.ModelStatus == OptimizationModelStatus.Optimal; }
         }
 
-        public override IEnumerable<HH> BB()
+        public override IEnumerable<BranchAndBoundNode> BB()
         {
             bool branchDown;
             // Both children share the parent's branch variable; the first child's direction comes
             // from the sign of that variable's amn entry.
-            yield return new AS(this, ((HH)this).get_DB() + 1, fractionalCount, branchIndex, branchDown = ano.amn[branchIndex] <= 0d);
-            yield return new AS(this, ((HH)this).get_DB() + 1, fractionalCount, branchIndex, !branchDown);
+            yield return new LinearProgramNode(this, ((BranchAndBoundNode)this).get_DB() + 1, fractionalCount, branchIndex, branchDown = ano.amn[branchIndex] <= 0d);
+            yield return new LinearProgramNode(this, ((BranchAndBoundNode)this).get_DB() + 1, fractionalCount, branchIndex, !branchDown);
         }
 
         #endregion
-        #region IComparable<AS> Members
+        #region IComparable<LinearProgramNode> Members
 
-        public override int CompareTo(HH other)
+        public override int CompareTo(BranchAndBoundNode other)
         {
-            AS os = (AS)other;
+            LinearProgramNode os = (LinearProgramNode)other;
             // Ranks nodes by depth minus twice the fractional count, so a deep node with few
             // fractional variables comes first.
-            if (((HH)this).get_DB() - 2 * fractionalCount > other.get_DB() - 2 * os.fractionalCount)
+            if (((BranchAndBoundNode)this).get_DB() - 2 * fractionalCount > other.get_DB() - 2 * os.fractionalCount)
                 return -1;
-            if (((HH)this).get_DB() - 2 * fractionalCount < other.get_DB() - 2 * os.fractionalCount)
+            if (((BranchAndBoundNode)this).get_DB() - 2 * fractionalCount < other.get_DB() - 2 * os.fractionalCount)
                 return 1;
             // Depth alone decides only when the depths differ by more than 2.
-            if (((HH)this).get_DB() > other.get_DB() + 2)
+            if (((BranchAndBoundNode)this).get_DB() > other.get_DB() + 2)
                 return -1;
-            if (((HH)this).get_DB() + 2 < other.get_DB())
+            if (((BranchAndBoundNode)this).get_DB() + 2 < other.get_DB())
                 return 1;
             int k = base.CompareTo(other);
             if (k != 0)
@@ -184,7 +184,7 @@ namespace Extreme
             return 0;
         }
 
-        int IComparable<AS>.CompareTo(AS other)
+        int IComparable<LinearProgramNode>.CompareTo(LinearProgramNode other)
         {
             return this.CompareTo(other);
         }

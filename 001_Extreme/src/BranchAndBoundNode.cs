@@ -7,12 +7,12 @@ namespace Extreme
     /// A node of a branch-and-bound search: its depth and the bound its parent gave it. Nodes
     /// with the smaller bound come first.
     /// </summary>
-    internal abstract class HH : IComparable<HH>
+    internal abstract class BranchAndBoundNode : IComparable<BranchAndBoundNode>
     {
         int depth;
         double bound;
 
-        protected HH(int depth, double bound)
+        protected BranchAndBoundNode(int depth, double bound)
         {
             this.depth = depth;
             this.bound = bound;
@@ -40,9 +40,9 @@ namespace Extreme
         public abstract bool AB { get; }
 
         /// <summary>The child nodes.</summary>
-        public abstract IEnumerable<HH> BB();
+        public abstract IEnumerable<BranchAndBoundNode> BB();
 
-        public virtual int CompareTo(HH other)
+        public virtual int CompareTo(BranchAndBoundNode other)
         {
             if (bound < other.bound)
                 return -1;

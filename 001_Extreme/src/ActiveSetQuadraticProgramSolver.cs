@@ -9,7 +9,7 @@ namespace Extreme
 	/// <summary>
 	/// Implementation of an active set method to solve a quadratic programming problem.
 	/// </summary>
-	class ZS : MultidimensionalOptimizer
+	class ActiveSetQuadraticProgramSolver : MultidimensionalOptimizer
 	{
 		#region Private fields
 		// Method to use for solving the equality constrained subproblems.
@@ -36,7 +36,7 @@ namespace Extreme
 		DenseVector inverseSolution;
 
 		// The active set
-		TS activeInverseCost;
+		ActiveSet activeInverseCost;
 
 		// The current point
 		DenseVector currentPoint;
@@ -66,7 +66,7 @@ namespace Extreme
 		/// Initializes a new instance, using the specified quadratic program.
 		/// </summary>
 		/// <param name="program">The quadratic program.</param>
-		public ZS(QuadraticProgram program)
+		public ActiveSetQuadraticProgramSolver(QuadraticProgram program)
 			: base(false)
 		{
 			this.qpInternal = new QuadraticProgramData(program);
@@ -76,7 +76,7 @@ namespace Extreme
 			ObjectiveFunction = Evaluate;
 		}
 
-		internal ZS(QuadraticProgramData program)
+		internal ActiveSetQuadraticProgramSolver(QuadraticProgramData program)
 			: base(false)
 		{
 			this.qpInternal = program;
@@ -107,7 +107,7 @@ namespace Extreme
 		/// <summary>
 		/// Gets the active set.
 		/// </summary>
-		public TS Cost
+		public ActiveSet Cost
 		{
 			get { return activeInverseCost; }
 		}
@@ -127,7 +127,7 @@ namespace Extreme
 
 		internal KS Reduce()
 		{
-			IAB solver = new IAB();
+			RevisedSimplex solver = new RevisedSimplex();
 			solver.set_O(qpInternal.O());
 			OptimizationModelStatus modelStatus = solver.dtd();
 			return (KS)solver.SolutionReport;
@@ -245,7 +245,7 @@ namespace Extreme
 			// Only the initialization of the active set here.
 			if (!initialized)
 			{
-				activeInverseCost = new TS(qpInternal);
+				activeInverseCost = new ActiveSet(qpInternal);
 				inverseSolution = Vector.Create(variableCount, qpInternal.amn, true);
 				inverseCost = qpInternal.QuadraticTerms;
 				terms = Vector.Create(variableCount);

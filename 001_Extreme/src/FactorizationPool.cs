@@ -7,17 +7,17 @@ namespace Extreme
     /// A pool of factorizations. The first request gets the initial one, and later requests take
     /// pooled ones or copies.
     /// </summary>
-    internal class YR
+    internal class FactorizationPool
     {
-        IAB initialFactorization;
+        RevisedSimplex initialFactorization;
 
         bool initialAvailable;
 
-        Stack<IAB> available = new Stack<IAB>();
+        Stack<RevisedSimplex> available = new Stack<RevisedSimplex>();
 
-        List<IAB> allFactorizations = new List<IAB>();
+        List<RevisedSimplex> allFactorizations = new List<RevisedSimplex>();
 
-        public YR(IAB factorization)
+        public FactorizationPool(RevisedSimplex factorization)
         {
             initialFactorization = factorization;
             initialAvailable = true;
@@ -27,7 +27,7 @@ namespace Extreme
         /// <summary>
         /// Pops..
         /// </summary>
-        public IAB O()
+        public RevisedSimplex O()
         {
             lock (available)
             {
@@ -54,7 +54,7 @@ namespace Extreme
         /// <summary>
         /// Returns a factorization to the pool; the same one must not be returned twice.
         /// </summary>
-        public void O(IAB op2)
+        public void O(RevisedSimplex op2)
         {
             lock (available)
             {

@@ -12,7 +12,7 @@ namespace Extreme
     /// that of a row its coefficients. The bounds of row i are [-ub[n+i], -lb[n+i]] (the row's
     /// slack holds the negated bounds).
     /// </summary>
-    internal class TS
+    internal class ActiveSet
     {
         readonly QuadraticProgramData program;
         readonly int n, m;
@@ -23,7 +23,7 @@ namespace Extreme
         DenseMatrix basis;
         DenseVector targets;
 
-        public TS(QuadraticProgramData program)
+        public ActiveSet(QuadraticProgramData program)
         {
             this.program = program;
             n = program.ColumnCount;
