@@ -34,7 +34,7 @@ namespace Extreme
                 return;
             }
             if (n == 0) return;
-            int nb = Math.Min(Z(1, "DPBTRF", upper ? "U" : "L", n, kd, -1, -1), nbmax);
+            int nb = Math.Min(Ilaenv(1, "DPBTRF", upper ? "U" : "L", n, kd, -1, -1), nbmax);
             if (nb <= 1 || nb > kd)
             {
                 Pbtf2(uplo, n, kd, ab, out info);

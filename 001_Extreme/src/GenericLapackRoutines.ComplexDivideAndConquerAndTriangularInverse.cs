@@ -32,7 +32,7 @@ namespace Extreme
             { 
                 // Matrices no larger than this crossover size take the direct solver instead of
                 // divide and conquer.
-                smallSize = GenericLapackRoutines<A>.Z(9, "ZSTEDC", " ", 0, 0, 0, 0); 
+                smallSize = GenericLapackRoutines<A>.Ilaenv(9, "ZSTEDC", " ", 0, 0, 0, 0); 
                 if (order <= 1 || vectorMode == 0) 
                 { 
                     workMin = 1; 
@@ -322,7 +322,7 @@ namespace Extreme
                 } 
                 info = 0; 
             } 
-            blockSize = GenericLapackRoutines<A>.Z(1, "ZTRTRI", Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(triangle).ToString() + Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(diagonal).ToString(),  
+            blockSize = GenericLapackRoutines<A>.Ilaenv(1, "ZTRTRI", Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(triangle).ToString() + Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(diagonal).ToString(),  
                 order, -1, -1, -1); 
             if (blockSize <= 1 || blockSize >= order) 
             { 

@@ -89,13 +89,13 @@ Array1D<Complex<A>> eigenvalues, int iloz, int ihiz, Array2D<Complex<A>> z, Arra
                 }
                 // Every tuning value comes from Z by an integer selector; the two-character jbcmpz
                 // encodes the job (Schur or eigenvalues only, vectors or none) for that lookup.
-                nwr = Z(13, "ZLAQR4", jbcmpz, n, ilo, ihi, lwork);
+                nwr = Ilaenv(13, "ZLAQR4", jbcmpz, n, ilo, ihi, lwork);
                 nwr = System.Math.Max(2, nwr);
                 // Window size is kept at least 2 but no more than the active block and (n-1)/3,
                 // because the workspace slices cut from h below need about three windows of rows.
                 // For example, n = 40 caps it at 13.
                 nwr = System.Math.Min(ihi - ilo + 1, System.Math.Min((n - 1) / 3, nwr));
-                nsr = Z(15, "ZLAQR4", jbcmpz, n, ilo, ihi, lwork);
+                nsr = Ilaenv(15, "ZLAQR4", jbcmpz, n, ilo, ihi, lwork);
                 nsr = System.Math.Min(nsr, System.Math.Min((n + 6) / 9, ihi - ilo));
                 // Shift counts must be even and at least 2; for example nsr = 7 becomes 6.
                 nsr = System.Math.Max(2, nsr - nsr % 2);
@@ -109,11 +109,11 @@ eigenvalues, h, n, h, n, h, work, -1);
                     work[0] = new Complex<A>(Operations<A>.FromInt32(optimalWork), Operations<A>.FromInt32(0));
                     return;
                 }
-                nmin = Z(12, "ZLAQR4", jbcmpz, n, ilo, ihi, lwork);
+                nmin = Ilaenv(12, "ZLAQR4", jbcmpz, n, ilo, ihi, lwork);
                 nmin = System.Math.Max(11, nmin);
-                nibble = Z(14, "ZLAQR4", jbcmpz, n, ilo, ihi, lwork);
+                nibble = Ilaenv(14, "ZLAQR4", jbcmpz, n, ilo, ihi, lwork);
                 nibble = System.Math.Max(0, nibble);
-                kacc22 = Z(16, "ZLAQR4", jbcmpz, n, ilo, ihi, lwork);
+                kacc22 = Ilaenv(16, "ZLAQR4", jbcmpz, n, ilo, ihi, lwork);
                 kacc22 = System.Math.Max(0, kacc22);
                 kacc22 = System.Math.Min(2, kacc22);
                 // Caps based on lwork keep the chosen window and shift counts inside the workspace
@@ -386,7 +386,7 @@ cabs1(h[kwtop, kwtop]))))) {
             O(MatrixTriangle.Upper, jw, jw, h.From(kwtop, kwtop), t);
             CoreImplementations<A>.Blas.Copy(jw - 1, h.VectorFrom(kwtop + 1, kwtop, ldh + 1), t.VectorFrom(1, 0, ldt + 1));
             O(MatrixTriangle.Both, jw, jw, Complex<A>.Zero, Complex<A>.One, v);
-            nmin = Z(12, "ZLAQR3", "SV", jw, 1, jw, lwork);
+            nmin = Ilaenv(12, "ZLAQR3", "SV", jw, 1, jw, lwork);
             if (jw > nmin) {
                 O(true, true, jw, 1, jw, t, shifts.From(kwtop), 1, jw, v, work, lwork, out infoQR);
             } else {

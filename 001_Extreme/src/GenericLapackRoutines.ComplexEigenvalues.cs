@@ -46,7 +46,7 @@ namespace Extreme
             else if (vr.LeadingDimension < 1 || (wantvr && vr.LeadingDimension < n))
                 info = -10;
             int minwrk = Math.Max(1, 2 * n);
-            int maxwrk = Math.Max(minwrk, n + n * Math.Max(1, Z(1, "ZGEHRD", " ", n, 1, n, 0)));
+            int maxwrk = Math.Max(minwrk, n + n * Math.Max(1, Ilaenv(1, "ZGEHRD", " ", n, 1, n, 0)));
             if (info == 0)
             {
                 work[0] = new Complex<A>(Operations<A>.FromInt32(maxwrk));
@@ -436,7 +436,7 @@ namespace Extreme
             {
                 // The optimal workspace comes from the block size of the inner QR-based generation
                 // on an nh-by-nh problem.
-                nb = Z(1, "ZUNGQR", " ", nh, nh, nh, -1);
+                nb = Ilaenv(1, "ZUNGQR", " ", nh, nh, nh, -1);
                 lwkopt = Math.Max(1, nh) * nb;
                 work[0] = new Complex<A>(Operations<A>.FromInt32(lwkopt));
             }
@@ -541,7 +541,7 @@ namespace Extreme
             info = 0;
             // Z(1, ...) is the blocking-size lookup; the optimal workspace is n columns times that
             // block size and is reported in work[0] even if validation later fails.
-            nb = Z(1, "ZUNGQR", " ", m, n, k, -1);
+            nb = Ilaenv(1, "ZUNGQR", " ", m, n, k, -1);
             lwkopt = Math.Max(1, n) * nb;
             work[0] = new Complex<A>(Operations<A>.FromInt32(lwkopt));
             // A workLength of -1 marks a workspace-size query: arguments are still checked, but
@@ -597,7 +597,7 @@ namespace Extreme
             {
 
                 // Determine when to cross over from blocked to unblocked code.
-                nx = Math.Max(0, Z(3, "ZUNGQR", " ", m, n, k, -1));
+                nx = Math.Max(0, Ilaenv(3, "ZUNGQR", " ", m, n, k, -1));
                 if (nx < k)
                 {
 
@@ -609,7 +609,7 @@ namespace Extreme
                         // Not enough workspace to use optimal NB: reduce NB and
                         // determine the minimum value of NB.
                         nb = workLength / ldwork;
-                        nbmin = Math.Max(2, Z(2, "ZUNGQR", " ", m, n, k, -1));
+                        nbmin = Math.Max(2, Ilaenv(2, "ZUNGQR", " ", m, n, k, -1));
                     }
                 }
             }

@@ -1154,7 +1154,7 @@ namespace Extreme
             A zero = Operations<A>.Zero, one = Operations<A>.One, two = Operations<A>.FromInt32(2), half = Operations<A>.Divide(Operations<A>.One, Operations<A>.FromInt32(2));
             var ops = CoreImplementations<A>.Blas;
             info = 0;
-            int nb = Z(1, "ZGETRI", " ", n, -1, -1, -1);
+            int nb = Ilaenv(1, "ZGETRI", " ", n, -1, -1, -1);
             work[0] = new Complex<A>(Operations<A>.FromInt32(n * nb), zero);
             bool query = lwork == -1;
             if (n < 0) info = -1;
@@ -1178,7 +1178,7 @@ namespace Extreme
                 if (lwork < iws)
                 {
                     nb = lwork / ldwork;
-                    nbmin = Math.Max(2, Z(2, "ZGETRI", " ", n, -1, -1, -1));
+                    nbmin = Math.Max(2, Ilaenv(2, "ZGETRI", " ", n, -1, -1, -1));
                 }
             }
             else
@@ -1437,7 +1437,7 @@ namespace Extreme
 			}
 
 			// Determine the block size for this environment.
-			nb = Z(1, "ZPOTRF", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1);
+			nb = Ilaenv(1, "ZPOTRF", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1);
 
 			// The unblocked routine is used when the block size is trivial or at least n, since
 			// blocking would then give no gain.
@@ -1962,7 +1962,7 @@ namespace Extreme
             //
             //     Determine the block size for this environment.
             //
-            blockSize = Z(1, "ZPBTRF", ManagedLapack.ToLapackChar(uplo).ToString(), order, bandwidth, -1, -1);
+            blockSize = Ilaenv(1, "ZPBTRF", ManagedLapack.ToLapackChar(uplo).ToString(), order, bandwidth, -1, -1);
             // The workspace is a fixed 33x32 array, so the block size is capped at 32.
             blockSize = Math.Min(blockSize, 32);
             // Blocking pays off only when a block fits inside the band. Otherwise, and when no
@@ -2166,7 +2166,7 @@ namespace Extreme
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
             A zero = Operations<A>.Zero, one = Operations<A>.One, two = Operations<A>.FromInt32(2), half = Operations<A>.Divide(Operations<A>.One, Operations<A>.FromInt32(2));
             info = 0;
-            int nb = Z(1, "ZGEQRF", " ", m, n, -1, -1);
+            int nb = Ilaenv(1, "ZGEQRF", " ", m, n, -1, -1);
             work[0] = new Complex<A>(Operations<A>.FromInt32(n * nb), zero);
             bool query = lwork == -1;
             if (m < 0) info = -1;
@@ -2191,14 +2191,14 @@ namespace Extreme
             int ldwork = n;
             if (nb > 1 && nb < k)
             {
-                nx = Math.Max(0, Z(3, "ZGEQRF", " ", m, n, -1, -1));
+                nx = Math.Max(0, Ilaenv(3, "ZGEQRF", " ", m, n, -1, -1));
                 if (nx < k)
                 {
                     iws = ldwork * nb;
                     if (lwork < iws)
                     {
                         nb = lwork / ldwork;
-                        nbmin = Math.Max(2, Z(2, "ZGEQRF", " ", m, n, -1, -1));
+                        nbmin = Math.Max(2, Ilaenv(2, "ZGEQRF", " ", m, n, -1, -1));
                     }
                 }
             }

@@ -351,7 +351,7 @@ namespace Extreme {
             else if (workLength < 1 && !workQuery) info = -7;
             if (info == 0) {
                 // Ask for the tuned block size for this routine and triangle.
-                blockSize = GenericLapackRoutines<A>.Z(1, "ZHETRF", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(storedTriangle).ToString(), order, -1, -1, -1);
+                blockSize = GenericLapackRoutines<A>.Ilaenv(1, "ZHETRF", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(storedTriangle).ToString(), order, -1, -1, -1);
                 optimalWorkLength = order * blockSize;
                 work[0] = Extreme.Mathematics.Operations<Extreme.Mathematics.Complex<A>>.FromInt32.Invoke(optimalWorkLength);
             }
@@ -368,7 +368,7 @@ namespace Extreme {
             if (blockSize > 1 && blockSize < order) {
                 if (workLength < workLeadingDimension * blockSize) {
                     blockSize = System.Math.Max(workLength / workLeadingDimension, 1);
-                    minimumBlockSize = System.Math.Max(2, GenericLapackRoutines<A>.Z(2, "ZHETRF", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(storedTriangle).ToString(), order, -1, -1, -1));
+                    minimumBlockSize = System.Math.Max(2, GenericLapackRoutines<A>.Ilaenv(2, "ZHETRF", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(storedTriangle).ToString(), order, -1, -1, -1));
                 }
             }
             if (blockSize < minimumBlockSize) blockSize = order;

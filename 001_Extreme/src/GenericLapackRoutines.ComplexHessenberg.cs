@@ -394,7 +394,7 @@ namespace Extreme
 			{
 				// The size is capped at 64 so that a block always fits the fixed triangular
 				// factor.
-				blockSize = Math.Min(64, Z(1, "ZUNMQR", ManagedLapack.ToLapackChar(side).ToString() + ManagedLapack.ToLapackChar(transpose).ToString(), rows, columns, reflectors, -1));
+				blockSize = Math.Min(64, Ilaenv(1, "ZUNMQR", ManagedLapack.ToLapackChar(side).ToString() + ManagedLapack.ToLapackChar(transpose).ToString(), rows, columns, reflectors, -1));
 				workSize = Math.Max(1, workOrder) * blockSize;
 				// The optimal work length is reported even when the call is only a size query.
 				work[0] = new Complex<A>(Operations<A>.FromInt32(workSize));
@@ -421,7 +421,7 @@ namespace Extreme
 				if (workLength < workOrder * blockSize)
 				{
 					blockSize = workLength / workLeadingDimension;
-					minimumBlockSize = Math.Max(2, Z(2, "ZUNMQR", ManagedLapack.ToLapackChar(side).ToString() + ManagedLapack.ToLapackChar(transpose).ToString(), rows, columns, reflectors, -1));
+					minimumBlockSize = Math.Max(2, Ilaenv(2, "ZUNMQR", ManagedLapack.ToLapackChar(side).ToString() + ManagedLapack.ToLapackChar(transpose).ToString(), rows, columns, reflectors, -1));
 				}
 			}
 
@@ -529,9 +529,9 @@ namespace Extreme
 			{
 				int blockSize;
 				if (left)
-					blockSize = Z(1, "ZUNMQR", ManagedLapack.ToLapackChar(side).ToString() + ManagedLapack.ToLapackChar(transpose).ToString(), reflectorCount, columns, reflectorCount, -1);
+					blockSize = Ilaenv(1, "ZUNMQR", ManagedLapack.ToLapackChar(side).ToString() + ManagedLapack.ToLapackChar(transpose).ToString(), reflectorCount, columns, reflectorCount, -1);
 				else
-					blockSize = Z(1, "ZUNMQR", ManagedLapack.ToLapackChar(side).ToString() + ManagedLapack.ToLapackChar(transpose).ToString(), rows, reflectorCount, reflectorCount, -1);
+					blockSize = Ilaenv(1, "ZUNMQR", ManagedLapack.ToLapackChar(side).ToString() + ManagedLapack.ToLapackChar(transpose).ToString(), rows, reflectorCount, reflectorCount, -1);
 				workSize = Math.Max(1, workOrder) * blockSize;
 				work[0] = new Complex<A>(Operations<A>.FromInt32(workSize));
 			}
@@ -827,7 +827,7 @@ namespace Extreme
                     lwkopt = 1;
                 else
                 {
-                    nb = Math.Min(nbmax, Z(1, "ZUNMQL", opts, m, n, k, -1));
+                    nb = Math.Min(nbmax, Ilaenv(1, "ZUNMQL", opts, m, n, k, -1));
                     lwkopt = nw * nb;
                 }
                 work[0] = new Complex<A>(Operations<A>.FromInt32(lwkopt));
@@ -847,7 +847,7 @@ namespace Extreme
                 if (lwork < lwkopt)
                 {
                     nb = lwork / ldwork;
-                    nbmin = Math.Max(2, Z(2, "ZUNMQL", opts, m, n, k, -1));
+                    nbmin = Math.Max(2, Ilaenv(2, "ZUNMQL", opts, m, n, k, -1));
                 }
             }
 

@@ -121,7 +121,7 @@ namespace Extreme
                     else ch = ManagedLapack.ReplaceCharacter(ch, 1, 'N');
 
                     // Recommended deflation window size.
-                    nwr = Z(13, "ZLAQR0", ch, n, ilo, ihi, lWork);
+                    nwr = Ilaenv(13, "ZLAQR0", ch, n, ilo, ihi, lWork);
                     // The deflation window needs at least 2 rows. It can be no larger than the
                     // active block, and no larger than (n-1)/3, because its workspace is carved
                     // out of h itself. For example, n = 30 caps the window at 9.
@@ -129,7 +129,7 @@ namespace Extreme
                     nwr = Math.Min(ihi - ilo + 1, Math.Min((n - 1) / 3, nwr));
 
                     // Recommended number of simultaneous shifts.
-                    nsr = Z(15, "ZLAQR0", ch, n, ilo, ihi, lWork);
+                    nsr = Ilaenv(15, "ZLAQR0", ch, n, ilo, ihi, lWork);
                     // The shift count is capped by the block size and by (n+6)/9, then forced to
                     // be even and at least 2. For example, 7 becomes 6.
                     nsr = Math.Min(nsr, Math.Min((n + 6) / 9, ihi - ilo));
@@ -150,15 +150,15 @@ namespace Extreme
                     }
 
                     // Crossover point to the small matrix algorithm.
-                    nMin = Z(12, "ZLAQR0", ch, n, ilo, ihi, lWork);
+                    nMin = Ilaenv(12, "ZLAQR0", ch, n, ilo, ihi, lWork);
                     // The crossover never drops below 11, so the small-matrix path above and the
                     // recursive shift computation below agree on a lower limit.
                     nMin = Math.Max(11, nMin);
                     // Threshold for skipping a QR sweep.
-                    nibble = Z(14, "ZLAQR0", ch, n, ilo, ihi, lWork);
+                    nibble = Ilaenv(14, "ZLAQR0", ch, n, ilo, ihi, lWork);
                     nibble = Math.Max(0, nibble);
                     // Use of matrix-matrix multiplication in the sweeps.
-                    kacc22 = Z(16, "ZLAQR0", ch, n, ilo, ihi, lWork);
+                    kacc22 = Ilaenv(16, "ZLAQR0", ch, n, ilo, ihi, lWork);
                     kacc22 = Math.Max(0, kacc22);
                     // kacc22 is clamped to 0..2 before it is passed on to the sweep.
                     kacc22 = Math.Min(2, kacc22);

@@ -55,13 +55,13 @@ namespace Extreme
             {
                 if (upper)
                 {
-                    if (left) nb = Z(1, "ZUNMQL", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(trans).ToString(), rowCount - 1, columnCount, rowCount - 1, -1);
-                    else nb = Z(1, "ZUNMQL", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(trans).ToString(), rowCount, columnCount - 1, columnCount - 1, -1);
+                    if (left) nb = Ilaenv(1, "ZUNMQL", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(trans).ToString(), rowCount - 1, columnCount, rowCount - 1, -1);
+                    else nb = Ilaenv(1, "ZUNMQL", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(trans).ToString(), rowCount, columnCount - 1, columnCount - 1, -1);
                 }
                 else
                 {
-                    if (left) nb = Z(1, "ZUNMQR", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(trans).ToString(), rowCount - 1, columnCount, rowCount - 1, -1);
-                    else nb = Z(1, "ZUNMQR", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(trans).ToString(), rowCount, columnCount - 1, columnCount - 1, -1);
+                    if (left) nb = Ilaenv(1, "ZUNMQR", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(trans).ToString(), rowCount - 1, columnCount, rowCount - 1, -1);
+                    else nb = Ilaenv(1, "ZUNMQR", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(trans).ToString(), rowCount, columnCount - 1, columnCount - 1, -1);
                 }
                 // The optimal workspace is one block of nb vectors per row or column of the side
                 // not being transformed. For example, nw = 100 and nb = 32 give 3200.
@@ -173,7 +173,7 @@ namespace Extreme
                 }
                 else
                 {
-                    nmin = Z(12, "ZHSEQR", job.ToString() + compz.ToString(), order, ilo, ihi, lwork);
+                    nmin = Ilaenv(12, "ZHSEQR", job.ToString() + compz.ToString(), order, ilo, ihi, lwork);
                     // The crossover size is never below 11, whatever the tuning call returns.
                     // Matrices at or below it use the small-matrix routine first.
                     nmin = Math.Max(11, nmin);

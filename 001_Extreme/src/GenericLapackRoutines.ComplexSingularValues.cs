@@ -47,7 +47,7 @@ namespace Extreme
                 info = -8;
             else if (vt.LeadingDimension < 1 || (wntqa && vt.LeadingDimension < n) || (wntqs && vt.LeadingDimension < minmn) || (wntqo && m >= n && vt.LeadingDimension < n))
                 info = -10;
-            int nb = Math.Max(1, Z(1, "ZGEBRD", " ", m, n, -1, -1));
+            int nb = Math.Max(1, Ilaenv(1, "ZGEBRD", " ", m, n, -1, -1));
             int minwrk = 2 * minmn + Math.Max(m, n);
             int maxwrk = Math.Max(minwrk, 2 * minmn + (m + n) * nb);
             if (info == 0)
@@ -164,7 +164,7 @@ namespace Extreme
             A two = Operations<A>.FromInt32(2);
             A half = Operations<A>.Divide(Operations<A>.One, Operations<A>.FromInt32(2));
             info = 0;
-            int nb = Math.Max(1, Z(1, "ZGEBRD", " ", m, n, -1, -1));
+            int nb = Math.Max(1, Ilaenv(1, "ZGEBRD", " ", m, n, -1, -1));
             int lwkopt = (m + n) * nb;
             work[0] = new Complex<A>(Operations<A>.FromInt32(lwkopt));
             bool lquery = lwork == -1;
@@ -195,13 +195,13 @@ namespace Extreme
             if (nb > 1 && nb < minmn)
             {
                 // The crossover point to the unblocked code.
-                nx = Math.Max(nb, Z(3, "ZGEBRD", " ", m, n, -1, -1));
+                nx = Math.Max(nb, Ilaenv(3, "ZGEBRD", " ", m, n, -1, -1));
                 if (nx < minmn)
                 {
                     int ws = (m + n) * nb;
                     if (lwork < ws)
                     {
-                        int nbmin = Z(2, "ZGEBRD", " ", m, n, -1, -1);
+                        int nbmin = Ilaenv(2, "ZGEBRD", " ", m, n, -1, -1);
                         if (lwork >= (m + n) * nbmin)
                             nb = lwork / (m + n);
                         else
@@ -560,7 +560,7 @@ namespace Extreme
             info = 0;
             // As in the column version, the optimal workspace is m rows times the block size and
             // is published before validation.
-            nb = Z(1, "ZUNGLQ", " ", m, n, k, -1);
+            nb = Ilaenv(1, "ZUNGLQ", " ", m, n, k, -1);
             lwkopt = Math.Max(1, m) * nb;
             work[0] = new Complex<A>(Operations<A>.FromInt32(lwkopt));
             lquery = workLength == -1;
@@ -610,7 +610,7 @@ namespace Extreme
             {
 
                 // Determine when to cross over from blocked to unblocked code.
-                nx = Math.Max(0, Z(3, "ZUNGLQ", " ", m, n, k, -1));
+                nx = Math.Max(0, Ilaenv(3, "ZUNGLQ", " ", m, n, k, -1));
                 if (nx < k)
                 {
 
@@ -622,7 +622,7 @@ namespace Extreme
                         // Not enough workspace to use optimal NB: reduce NB and determine the
                         // minimum value of NB.
                         nb = workLength / ldwork;
-                        nbmin = Math.Max(2, Z(2, "ZUNGLQ", " ", m, n, k, -1));
+                        nbmin = Math.Max(2, Ilaenv(2, "ZUNGLQ", " ", m, n, k, -1));
                     }
                 }
             }

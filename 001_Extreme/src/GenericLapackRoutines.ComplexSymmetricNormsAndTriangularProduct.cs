@@ -290,7 +290,7 @@ namespace Extreme {
             if (n == 0) return;
             // Block size comes from the tuning query. Values of 1 or below, or at least n, use the
             // unblocked routine on the whole matrix.
-            blockSize = GenericLapackRoutines<A>.Z(1, "ZLAUUM", Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(triangle).ToString(), n, -1, -1, -1);
+            blockSize = GenericLapackRoutines<A>.Ilaenv(1, "ZLAUUM", Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(triangle).ToString(), n, -1, -1, -1);
             if (blockSize <= 1 || blockSize >= n) {
                 GenericLapackRoutines<A>.TriangularProductUnblocked(triangle, n, a, out info);
             } else if (upper) {

@@ -168,7 +168,7 @@ namespace Extreme {
           return;
         }
         // Check whether IEEE arithmetic may be relied upon.
-        Ieee = GenericLapackRoutines<A>.Z(10, "DLASQ2", "N", 1, 2, 3, 4) == 1 && GenericLapackRoutines<A>.Z(11, "DLASQ2", "N", 1, 2, 3, 4) == 1;
+        Ieee = GenericLapackRoutines<A>.Ilaenv(10, "DLASQ2", "N", 1, 2, 3, 4) == 1 && GenericLapackRoutines<A>.Ilaenv(11, "DLASQ2", "N", 1, 2, 3, 4) == 1;
         // Rearrange the data for locality.
         for (I = 2 * N - 1; I >= 1; I -= 2) {
           Z[2 * (I + 1) - 1] = Operations<A>.Zero;

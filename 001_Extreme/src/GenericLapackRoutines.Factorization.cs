@@ -104,7 +104,7 @@ namespace Extreme
                 }
             }
             string options = ManagedLapack.ToLapackChar(uplo).ToString() + ManagedLapack.ToLapackChar(diag).ToString();
-            int nb = Z(1, "DTRTRI", options, n, -1, -1, -1);
+            int nb = Ilaenv(1, "DTRTRI", options, n, -1, -1, -1);
             if (nb <= 1 || nb >= n)
             {
                 O(uplo, diag, n, a, out info);

@@ -95,7 +95,7 @@ namespace Extreme
                     }
                     // The optimal size adds order to the tridiagonal reduction's preferred block
                     // workspace, but is never below the minimum.
-                        optimalWork = Math.Max(minWork, order + Z(1, "ZHETRD", ManagedLapack.ToLapackChar(uplo).ToString(), order, -1, -1, -1));
+                        optimalWork = Math.Max(minWork, order + Ilaenv(1, "ZHETRD", ManagedLapack.ToLapackChar(uplo).ToString(), order, -1, -1, -1));
                     optimalRealWork = minRealWork;
                     optimalIntegerWork = minIntegerWork;
                 }
@@ -267,7 +267,7 @@ namespace Extreme
             condition = !(info == 0);
             if (!(condition))
             {
-                blockSize = Z(1, "ZHETRD", ManagedLapack.ToLapackChar(triangle).ToString(), n, -1, -1, -1);
+                blockSize = Ilaenv(1, "ZHETRD", ManagedLapack.ToLapackChar(triangle).ToString(), n, -1, -1, -1);
                 optimalWork = n * blockSize;
                 work[0] = new Complex<A>(Operations<A>.FromInt32(optimalWork));
             }
@@ -299,9 +299,9 @@ namespace Extreme
                     }
                     else
                     {
-                        // Blocking is used only when n exceeds the crossover returned by Z(3,
+                        // Blocking is used only when n exceeds the crossover returned by Ilaenv(3,
                         // ...), and never below the block size.
-                        crossover = System.Math.Max(blockSize, Z(3, "ZHETRD", ManagedLapack.ToLapackChar(triangle).ToString(), n, -1, -1, -1));
+                        crossover = System.Math.Max(blockSize, Ilaenv(3, "ZHETRD", ManagedLapack.ToLapackChar(triangle).ToString(), n, -1, -1, -1));
                         condition = crossover < n;
                         if (!(condition))
                         {
@@ -319,7 +319,7 @@ namespace Extreme
                                 // If that falls below the minimum from Z(2, ...), crossover = n
                                 // turns blocking off.
                                 blockSize = System.Math.Max(workLength / ldwork, 1);
-                                minBlockSize = Z(2, "ZHETRD", ManagedLapack.ToLapackChar(triangle).ToString(), n, -1, -1, -1);
+                                minBlockSize = Ilaenv(2, "ZHETRD", ManagedLapack.ToLapackChar(triangle).ToString(), n, -1, -1, -1);
                                 condition = blockSize >= minBlockSize;
                                 if (!(condition))
                                 {

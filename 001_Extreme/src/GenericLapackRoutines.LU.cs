@@ -67,7 +67,7 @@ namespace Extreme
                 return;
             }
             if (m == 0 || n == 0) return;
-            int nb = GenericLapackRoutines<A>.Z(1, "DGETRF", " ", m, n, -1, -1);
+            int nb = GenericLapackRoutines<A>.Ilaenv(1, "DGETRF", " ", m, n, -1, -1);
             int mn = Math.Min(m, n);
             if (nb <= 1 || nb >= mn)
             {
@@ -134,7 +134,7 @@ namespace Extreme
         {
             var blas = CoreImplementations<A>.Blas;
             info = 0;
-            int nb = GenericLapackRoutines<A>.Z(1, "DGETRI", " ", n, -1, -1, -1);
+            int nb = GenericLapackRoutines<A>.Ilaenv(1, "DGETRI", " ", n, -1, -1, -1);
             work[0] = Operations<A>.FromInt32(n * nb);
             bool query = lwork == -1;
             if (n < 0) info = -1;
@@ -155,7 +155,7 @@ namespace Extreme
                 if (lwork < iws)
                 {
                     nb = lwork / ldwork;
-                    nbmin = Math.Max(2, GenericLapackRoutines<A>.Z(2, "DGETRI", " ", n, -1, -1, -1));
+                    nbmin = Math.Max(2, GenericLapackRoutines<A>.Ilaenv(2, "DGETRI", " ", n, -1, -1, -1));
                 }
             }
             else
@@ -255,7 +255,7 @@ namespace Extreme
                 return;
             }
             if (m == 0 || n == 0) return;
-            int nb = GenericLapackRoutines<A>.Z(1, "ZGETRF", " ", m, n, -1, -1);
+            int nb = GenericLapackRoutines<A>.Ilaenv(1, "ZGETRF", " ", m, n, -1, -1);
             int mn = Math.Min(m, n);
             if (nb <= 1 || nb >= mn)
             {

@@ -486,7 +486,7 @@ namespace Extreme
             if (INFO == 0)
             {
                 // Determine the block size.
-                NB = Math.Min(64, Z(1, "DORMQR",
+                NB = Math.Min(64, Ilaenv(1, "DORMQR",
                           ManagedLapack.ToLapackChar(SIDE).ToString() +
                           ManagedLapack.ToLapackChar(TRANS).ToString(), M, N, K, -1));
                 LWKOPT = Math.Max(1, NW) * NB;
@@ -526,7 +526,7 @@ namespace Extreme
                         // Integer division rounds down. For example, LWORK = 250 with LDWORK = 100
                         // gives NB = 2.
                         NB = LWORK / LDWORK;
-                        NBMIN = Math.Max(2, Z(2, "DORMQR",
+                        NBMIN = Math.Max(2, Ilaenv(2, "DORMQR",
                                         ManagedLapack.ToLapackChar(SIDE).ToString() +
                                         ManagedLapack.ToLapackChar(TRANS).ToString(), M, N, K, -1));
                     }
@@ -731,11 +731,11 @@ namespace Extreme
                 {
                     // The block size is chosen as for the QR variant, on the NH-order submatrix
                     // that Q actually acts on.
-                    NB = Z(1, "DORMQR", ManagedLapack.ToLapackChar(SIDE).ToString() + ManagedLapack.ToLapackChar(TRANS).ToString(), NH, N, NH, -1);
+                    NB = Ilaenv(1, "DORMQR", ManagedLapack.ToLapackChar(SIDE).ToString() + ManagedLapack.ToLapackChar(TRANS).ToString(), NH, N, NH, -1);
                 }
                 else
                 {
-                    NB = Z(1, "DORMQR", ManagedLapack.ToLapackChar(SIDE).ToString() + ManagedLapack.ToLapackChar(TRANS).ToString(), M, NH, NH, -1);
+                    NB = Ilaenv(1, "DORMQR", ManagedLapack.ToLapackChar(SIDE).ToString() + ManagedLapack.ToLapackChar(TRANS).ToString(), M, NH, NH, -1);
                 }
                 LWKOPT = Math.Max(1, NW) * NB;
                 WORK[0] = Operations<A>.FromInt32(LWKOPT);
@@ -879,7 +879,7 @@ namespace Extreme
 
             // The block size is looked up before the arguments are checked, so WORK[0] is written
             // even on the error paths.
-            NB = Z(1, "DORGQR", " ", M, N, K, -1);
+            NB = Ilaenv(1, "DORGQR", " ", M, N, K, -1);
             LWKOPT = Math.Max(1, N) * NB;
             WORK[0] = Operations<A>.FromInt32(LWKOPT);
             LQUERY = LWORK == -1;
@@ -919,7 +919,7 @@ namespace Extreme
             if ((NB > 1) && (NB < K))
             {
                 // Determine when to cross over from blocked to unblocked code.
-                NX = Math.Max(0, Z(3, "DORGQR", " ", M, N, K, -1));
+                NX = Math.Max(0, Ilaenv(3, "DORGQR", " ", M, N, K, -1));
                 // NX is the crossover point. Blocking is used only when more than NX reflectors
                 // remain for it.
                 if (NX < K)
@@ -931,7 +931,7 @@ namespace Extreme
                     {
                         // Reduce NB and determine the minimum value of NB.
                         NB = LWORK / LDWORK;
-                        NBMIN = Math.Max(2, Z(2, "DORGQR", " ", M, N, K, -1));
+                        NBMIN = Math.Max(2, Ilaenv(2, "DORGQR", " ", M, N, K, -1));
                     }
                 }
             }
@@ -1030,7 +1030,7 @@ namespace Extreme
 
             if (INFO == 0)
             {
-                NB = Z(1, "DORGQR", " ", NH, NH, NH, -1);
+                NB = Ilaenv(1, "DORGQR", " ", NH, NH, NH, -1);
                 LWKOPT = Math.Max(1, NH) * NB;
                 WORK[0] = Operations<A>.FromInt32(LWKOPT);
             }
@@ -1191,7 +1191,7 @@ namespace Extreme
 
             // Workspace scales with M here, not N, because the reflectors are applied from the
             // right to M rows.
-            NB = Z(1, "DORGLQ", " ", M, N, K, -1);
+            NB = Ilaenv(1, "DORGLQ", " ", M, N, K, -1);
             LWKOPT = Math.Max(1, M) * NB;
             WORK[0] = Operations<A>.FromInt32(LWKOPT);
             LQUERY = LWORK == -1;
@@ -1231,7 +1231,7 @@ namespace Extreme
             if ((NB > 1) && (NB < K))
             {
                 // Determine when to cross over from blocked to unblocked code.
-                NX = Math.Max(0, Z(3, "DORGLQ", " ", M, N, K, -1));
+                NX = Math.Max(0, Ilaenv(3, "DORGLQ", " ", M, N, K, -1));
                 if (NX < K)
                 {
                     // Determine if workspace is large enough for blocked code.
@@ -1241,7 +1241,7 @@ namespace Extreme
                     {
                         // Reduce NB and determine the minimum value of NB.
                         NB = LWORK / LDWORK;
-                        NBMIN = Math.Max(2, Z(2, "DORGLQ", " ", M, N, K, -1));
+                        NBMIN = Math.Max(2, Ilaenv(2, "DORGLQ", " ", M, N, K, -1));
                     }
                 }
             }

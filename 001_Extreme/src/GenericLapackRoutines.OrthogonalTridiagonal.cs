@@ -117,7 +117,7 @@ namespace Extreme
                     lwkopt = 1;
                 else
                 {
-                    nb = Math.Min(nbmax, Z(1, "DORMQL", opts, m, n, k, -1));
+                    nb = Math.Min(nbmax, Ilaenv(1, "DORMQL", opts, m, n, k, -1));
                     lwkopt = nw * nb;
                 }
                 work[0] = Operations<A>.FromInt32(lwkopt);
@@ -137,7 +137,7 @@ namespace Extreme
                 if (lwork < lwkopt)
                 {
                     nb = lwork / ldwork;
-                    nbmin = Math.Max(2, Z(2, "DORMQL", opts, m, n, k, -1));
+                    nbmin = Math.Max(2, Ilaenv(2, "DORMQL", opts, m, n, k, -1));
                 }
             }
 
@@ -217,9 +217,9 @@ namespace Extreme
                 string opts = ManagedLapack.ToLapackChar(side).ToString() + ManagedLapack.ToLapackChar(trans).ToString();
                 int nb;
                 if (upper)
-                    nb = left ? Z(1, "DORMQL", opts, m - 1, n, m - 1, -1) : Z(1, "DORMQL", opts, m, n - 1, n - 1, -1);
+                    nb = left ? Ilaenv(1, "DORMQL", opts, m - 1, n, m - 1, -1) : Ilaenv(1, "DORMQL", opts, m, n - 1, n - 1, -1);
                 else
-                    nb = left ? Z(1, "DORMQR", opts, m - 1, n, m - 1, -1) : Z(1, "DORMQR", opts, m, n - 1, n - 1, -1);
+                    nb = left ? Ilaenv(1, "DORMQR", opts, m - 1, n, m - 1, -1) : Ilaenv(1, "DORMQR", opts, m, n - 1, n - 1, -1);
                 lwkopt = nw * nb;
                 work[0] = Operations<A>.FromInt32(lwkopt);
             }

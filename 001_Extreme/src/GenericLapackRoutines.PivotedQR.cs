@@ -235,7 +235,7 @@ namespace Extreme
                 else
                 {
                     iws = 3 * n + 1;
-                    nb = GenericLapackRoutines<A>.Z(1, "DGEQRF", " ", m, n, -1, -1);
+                    nb = GenericLapackRoutines<A>.Ilaenv(1, "DGEQRF", " ", m, n, -1, -1);
                     lwkopt = 2 * n + (n + 1) * nb;
                 }
                 work[0] = Operations<A>.FromInt32(lwkopt);
@@ -280,11 +280,11 @@ namespace Extreme
             if (nfxd < minmn)
             {
                 int sm = m - nfxd, sn = n - nfxd, sminmn = minmn - nfxd;
-                nb = GenericLapackRoutines<A>.Z(1, "DGEQRF", " ", sm, sn, -1, -1);
+                nb = GenericLapackRoutines<A>.Ilaenv(1, "DGEQRF", " ", sm, sn, -1, -1);
                 int nbmin = 2, nx = 0;
                 if (nb > 1 && nb < sminmn)
                 {
-                    nx = Math.Max(0, GenericLapackRoutines<A>.Z(3, "DGEQRF", " ", sm, sn, -1, -1));
+                    nx = Math.Max(0, GenericLapackRoutines<A>.Ilaenv(3, "DGEQRF", " ", sm, sn, -1, -1));
                     if (nx < sminmn)
                     {
                         int minws = 2 * sn + (sn + 1) * nb;
@@ -292,7 +292,7 @@ namespace Extreme
                         if (lwork < minws)
                         {
                             nb = (lwork - 2 * sn) / (sn + 1);
-                            nbmin = Math.Max(2, GenericLapackRoutines<A>.Z(2, "DGEQRF", " ", sm, sn, -1, -1));
+                            nbmin = Math.Max(2, GenericLapackRoutines<A>.Ilaenv(2, "DGEQRF", " ", sm, sn, -1, -1));
                         }
                     }
                 }

@@ -18,7 +18,7 @@ namespace Extreme
         public static void Geqrf(int m, int n, Array2D<A> a, Array1D<A> tau, Array1D<A> work, int lwork, out int info)
         {
             info = 0;
-            int nb = GenericLapackRoutines<A>.Z(1, "DGEQRF", " ", m, n, -1, -1);
+            int nb = GenericLapackRoutines<A>.Ilaenv(1, "DGEQRF", " ", m, n, -1, -1);
             work[0] = Operations<A>.FromInt32(n * nb);
             bool query = lwork == -1;
             if (m < 0) info = -1;
@@ -40,14 +40,14 @@ namespace Extreme
             int nbmin = 2, nx = 0, iws = n, ldwork = n, iinfo;
             if (nb > 1 && nb < k)
             {
-                nx = Math.Max(0, GenericLapackRoutines<A>.Z(3, "DGEQRF", " ", m, n, -1, -1));
+                nx = Math.Max(0, GenericLapackRoutines<A>.Ilaenv(3, "DGEQRF", " ", m, n, -1, -1));
                 if (nx < k)
                 {
                     iws = ldwork * nb;
                     if (lwork < iws)
                     {
                         nb = lwork / ldwork;
-                        nbmin = Math.Max(2, GenericLapackRoutines<A>.Z(2, "DGEQRF", " ", m, n, -1, -1));
+                        nbmin = Math.Max(2, GenericLapackRoutines<A>.Ilaenv(2, "DGEQRF", " ", m, n, -1, -1));
                     }
                 }
             }

@@ -95,13 +95,13 @@ namespace Extreme
                     // The layout is scale (n), then tau (n), then the Hessenberg workspace, which
                     // gives 2 * n plus the block term. The smaller of this and the requirement
                     // with eigenvectors is kept.
-                    maxwrk = 2 * n + n * Z(1, "DGEHRD", " ", n, 1, n, 0);
+                    maxwrk = 2 * n + n * Ilaenv(1, "DGEHRD", " ", n, 1, n, 0);
 
                     // Left eigenvectors wanted.
                     if (wantvl)
                     {
                         minwrk = 4 * n;
-                        maxwrk = Math.Max(maxwrk, 2 * n + (n - 1) * Z(1, "DORGHR", " ", n, 1, n, -1));
+                        maxwrk = Math.Max(maxwrk, 2 * n + (n - 1) * Ilaenv(1, "DORGHR", " ", n, 1, n, -1));
 
                         // This workspace query runs the QR-iteration routine with lwork = -1 just
                         // to read its work[0]. info is set here, but it is overwritten only within
@@ -117,7 +117,7 @@ namespace Extreme
                     else if (wantvr)
                     {
                         minwrk = 4 * n;
-                        maxwrk = Math.Max(maxwrk, 2 * n + (n - 1) * Z(1, "DORGHR", " ", n, 1, n, -1));
+                        maxwrk = Math.Max(maxwrk, 2 * n + (n - 1) * Ilaenv(1, "DORGHR", " ", n, 1, n, -1));
 
                         AB('S', 'V', n, 1, n, a, wr, wi, vr, work, -1, out info);
 
@@ -797,7 +797,7 @@ namespace Extreme
 
             lquery = lwork == -1;
             // Compute the optimal workspace size.
-            nb = Math.Min(64, Z(1, "DGEHRD", " ", n, ilo, ihi, -1));
+            nb = Math.Min(64, Ilaenv(1, "DGEHRD", " ", n, ilo, ihi, -1));
             lwkopt = n * nb;
             // work[0] reports n * nb even on a workspace query, so a caller can size work before
             // any argument check succeeds.
@@ -841,7 +841,7 @@ namespace Extreme
             }
 
             // Determine the block size.
-            nb = Math.Min(64, Z(1, "DGEHRD", " ", n, ilo, ihi, -1));
+            nb = Math.Min(64, Ilaenv(1, "DGEHRD", " ", n, ilo, ihi, -1));
             nbmin = 2;
             iws = 1;
             if (nb > 1 && nb < nh)
@@ -849,7 +849,7 @@ namespace Extreme
                 // Determine when to cross over from blocked to unblocked code
                 // (last block is always handled by unblocked code)
 
-                nx = Math.Max(nb, Z(3, "DGEHRD", " ", n, ilo, ihi, -1));
+                nx = Math.Max(nb, Ilaenv(3, "DGEHRD", " ", n, ilo, ihi, -1));
                 if (nx < nh)
                 {
                     // Determine if workspace is large enough for blocked code.
@@ -860,7 +860,7 @@ namespace Extreme
                         // Not enough workspace to use optimal NB:  determine the
                         // minimum value of NB, and reduce NB or force use of
                         // unblocked code.
-                        nbmin = Math.Max(2, Z(2, "DGEHRD", " ", n, ilo, ihi, -1));
+                        nbmin = Math.Max(2, Ilaenv(2, "DGEHRD", " ", n, ilo, ihi, -1));
                         // With too little workspace, nb drops to the largest block that fits in
                         // lwork / n. For example, n = 100 and lwork = 1000 give nb = 10. Below
                         // nbmin, only the unblocked code is used.

@@ -52,7 +52,7 @@ namespace Extreme
                 info = -10;
 
             // Workspace: the reduction, the bidiagonal SVD and the generated Q and P'.
-            int nb = Math.Max(1, Z(1, "DGEBRD", " ", m, n, -1, -1));
+            int nb = Math.Max(1, Ilaenv(1, "DGEBRD", " ", m, n, -1, -1));
             int minwrk = wntqn ? 3 * minmn + Math.Max(Math.Max(m, n), 7 * minmn) : 3 * minmn + Math.Max(Math.Max(m, n), 4 * minmn * minmn + 4 * minmn);
             int maxwrk = Math.Max(minwrk, 3 * minmn + (m + n) * nb);
             if (info == 0)
@@ -389,7 +389,7 @@ namespace Extreme
             int lda = a.LeadingDimension;
             info = 0;
             //    Determine the block size.
-            nb = Math.Max(1, Z(1, "DGEBRD", " ", m, n, -1, -1));
+            nb = Math.Max(1, Ilaenv(1, "DGEBRD", " ", m, n, -1, -1));
             // The first ldwrkx*nb entries of work hold X (m by nb) and the rest hold Y (n by nb),
             // which is why the optimal size is (m+n)*nb.
             lwkopt = (m + n) * nb;
@@ -417,7 +417,7 @@ namespace Extreme
             if (nb > 1 && nb < minmn)
             {
                 //    Set the crossover point NX.
-                nx = Math.Max(nb, Z(3, "DGEBRD", " ", m, n, -1, -1));
+                nx = Math.Max(nb, Ilaenv(3, "DGEBRD", " ", m, n, -1, -1));
                 //*
                 //*       Determine when to switch from blocked to unblocked code.
                 //*
@@ -430,7 +430,7 @@ namespace Extreme
                         //*             Not enough work space for the optimal NB, consider using
                         //*             a smaller block size.
                         //*
-                        nbmin = Z(2, "DGEBRD", " ", m, n, -1, -1);
+                        nbmin = Ilaenv(2, "DGEBRD", " ", m, n, -1, -1);
                         if (lwork >= ((m + n) * nbmin))
                         {
                             // Uses as many columns as fit. For example, m+n = 300 and lwork = 2000
@@ -587,7 +587,7 @@ namespace Extreme
             int nx = 0;
             int lda = a.LeadingDimension;
             info = 0;
-            nb = Z(1, "DGELQF", " ", m, n, -1, -1);
+            nb = Ilaenv(1, "DGELQF", " ", m, n, -1, -1);
             // The blocked path keeps an ib-by-ib triangular factor in the first columns of an
             // m-row workspace and uses the remainder as scratch, hence m*nb.
             lwkopt = m * nb;
@@ -615,7 +615,7 @@ namespace Extreme
             //	Decide the block size.
             if (nb > 1 && nb < k)
             {
-                nx = Math.Max(0, Z(3, "DGELQF", " ", m, n, -1, -1));
+                nx = Math.Max(0, Ilaenv(3, "DGELQF", " ", m, n, -1, -1));
                 if (nx < k)
                 {
                     //*
@@ -630,7 +630,7 @@ namespace Extreme
                         // nb is reduced to the number of m-length columns that fit in lwork. If
                         // that falls below nbmin, the blocked path is abandoned.
                         nb = lwork / ldwork;
-                        nbmin = Math.Max(2, Z(2, "DGELQF", " ", m, n, -1, -1));
+                        nbmin = Math.Max(2, Ilaenv(2, "DGELQF", " ", m, n, -1, -1));
                     }
                 }
             }
@@ -784,7 +784,7 @@ namespace Extreme
                             // smallSize is the largest subproblem size handled directly rather
                             // than by further division; it also sets the stride of the
                             // compact-form storage used below.
-                            smallSize = Z(9, "DBDSDC", " ", 0, 0, 0, 0);
+                            smallSize = Ilaenv(9, "DBDSDC", " ", 0, 0, 0, 0);
                             do
                             {
                                 // A 1-by-1 matrix only needs its sign moved into the singular

@@ -48,7 +48,7 @@ namespace Extreme
             {
                 // The blocking query returns the panel width; the optimal workspace is one panel
                 // of order rows, e.g. order 1000 and panel 64 give 64000 elements.
-                panelSize = GenericLapackRoutines<A>.Z(1, "DSYTRF", ManagedLapack.ToLapackChar(triangle).ToString(), order, -1, -1, -1);
+                panelSize = GenericLapackRoutines<A>.Ilaenv(1, "DSYTRF", ManagedLapack.ToLapackChar(triangle).ToString(), order, -1, -1, -1);
                 optimalWork = order * panelSize;
                 work[0] = Operations<A>.FromInt32(optimalWork);
             }
@@ -73,7 +73,7 @@ namespace Extreme
                     panelSize = Math.Max(workLength / ldWork, 1);
                     // The second query gives the smallest panel worth blocking; it is never taken
                     // below 2, so a 2 by 2 pivot always fits in a panel.
-                    minPanelSize = Math.Max(2, GenericLapackRoutines<A>.Z(2, "DSYTRF", ManagedLapack.ToLapackChar(triangle).ToString(), order, -1, -1, -1
+                    minPanelSize = Math.Max(2, GenericLapackRoutines<A>.Ilaenv(2, "DSYTRF", ManagedLapack.ToLapackChar(triangle).ToString(), order, -1, -1, -1
                     ));
                 }
             }

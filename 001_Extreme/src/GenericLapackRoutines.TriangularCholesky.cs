@@ -95,7 +95,7 @@ namespace Extreme
                 return;
             }
             if (n == 0) return;
-            int nb = GenericLapackRoutines<A>.Z(1, "DPOTRF", upper ? "U" : "L", n, -1, -1, -1);
+            int nb = GenericLapackRoutines<A>.Ilaenv(1, "DPOTRF", upper ? "U" : "L", n, -1, -1, -1);
             if (nb <= 1 || nb >= n)
             {
                 Potf2(uplo, n, a, out info);

@@ -30,7 +30,7 @@ namespace Extreme
             }
             // With n=0 there is nothing to compute, and no workspace is touched.
             if (_a2 == 0) return;
-            _i33 = GenericLapackRoutines<A>.Z(9, "DLAED0", " ", 0, 0, 0, 0);
+            _i33 = GenericLapackRoutines<A>.Ilaenv(9, "DLAED0", " ", 0, 0, 0, 0);
             _a9[0] = _a2;
             _i34 = 0;
             _i35 = 0;

@@ -820,7 +820,7 @@ namespace Extreme
             if (info == 0)
             {
                 // Workspace requirements.
-                smlsiz = Z(9, "DSTEDC", " ", 0, 0, 0, 0);
+                smlsiz = Ilaenv(9, "DSTEDC", " ", 0, 0, 0, 0);
                 if (n <= 1 || icompz == 0)
                 {
                     liwmin = 1;

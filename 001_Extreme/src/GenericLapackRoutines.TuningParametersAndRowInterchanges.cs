@@ -14,7 +14,7 @@ namespace Extreme
         /// check returns at its first failure, so a later test never runs on a value that already
         /// failed.
         /// </summary>
-        public static int O(int checkNaN, A zero, A one)
+        public static int Ieeeck(int checkNaN, A zero, A one)
         {
             var result = 0;
             var nan1 = Operations<A>.Zero;
@@ -151,7 +151,7 @@ namespace Extreme
         /// count is computed only for specs 13, 15 and 16 and depends on the active size high - low
         /// + 1.
         /// </summary>
-        public static int V(int spec, string name, string options, int n, int low, int high, int workLength)
+        public static int Iparmq(int spec, string name, string options, int n, int low, int high, int workLength)
         {
             var result = 0;
             var size = 0;
@@ -256,10 +256,10 @@ namespace Extreme
         /// <summary>
         /// Returns a tuning value for the routine named by name. spec 1 gives the block size, spec
         /// 2 the minimum block size and spec 3 the crossover point; specs 4 through 11 return fixed
-        /// or computed values directly, and specs 12 through 16 are handled by V. Any other spec
+        /// or computed values directly, and specs 12 through 16 are handled by Iparmq. Any other spec
         /// gives -1.
         /// </summary>
-        public static int Z(int spec, string name, string options, int n1, int n2, int n3, int n4)
+        public static int Ilaenv(int spec, string name, string options, int n1, int n2, int n3, int n4)
         {
             var result = 0;
             var index = 0;
@@ -313,7 +313,7 @@ namespace Extreme
                     {
                         // Specs 10 and 11 report whether infinities work, with spec 10 also
                         // requiring NaN support.
-                        result = GenericLapackRoutines<A>.O(1,
+                        result = GenericLapackRoutines<A>.Ieeeck(1,
                             Operations<A>.Zero,
                             Operations<A>.One);
                     }
@@ -323,7 +323,7 @@ namespace Extreme
                     result = 1;
                     if (result == 1)
                     {
-                        result = GenericLapackRoutines<A>.O(0,
+                        result = GenericLapackRoutines<A>.Ieeeck(0,
                             Operations<A>.Zero,
                             Operations<A>.One);
                     }
@@ -334,7 +334,7 @@ namespace Extreme
                 case 14:
                 case 15:
                 case 16:
-                    result = GenericLapackRoutines<A>.V(spec,
+                    result = GenericLapackRoutines<A>.Iparmq(spec,
                         name,
                         options,
                         n1,

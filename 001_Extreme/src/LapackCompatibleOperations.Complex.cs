@@ -83,7 +83,7 @@ namespace Extreme
             {
                 // .. Determine the number of entries for WORK, RWORK and IWORK
                 // and check if they are large enough.
-                smlsiz = LapackRoutines.Z(9, "ZSTEDC", " ", 0, 0, 0, 0);
+                smlsiz = LapackRoutines.Ilaenv(9, "ZSTEDC", " ", 0, 0, 0, 0);
                 test = n > 1 && icompz != 0;
                 if (!test)
                 {
@@ -449,7 +449,7 @@ namespace Extreme
             }
 
             // Determine the block size for this environment.
-            nb = LapackRoutines.Z(1, "ZTRTRI", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(uplo).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(diag).ToString(), n, -1, -1, -1);
+            nb = LapackRoutines.Ilaenv(1, "ZTRTRI", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(uplo).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(diag).ToString(), n, -1, -1, -1);
             // Blocking is used only when 1 < nb < n. Otherwise the unblocked routine handles the
             // whole matrix.
             test = nb > 1 && nb < n;

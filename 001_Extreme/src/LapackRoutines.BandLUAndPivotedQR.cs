@@ -671,7 +671,7 @@ namespace Extreme
 			// The block size comes from the tuning query and is capped at 64, because the fixed
 			// 65-by-64 work arrays hold at most one block. If the block is 1, or wider than kl,
 			// the unblocked routine is used, since the blocked code assumes nb <= kl.
-			nb = Z(1, "DGBTRF", " ", m, n, kl, ku);
+			nb = Ilaenv(1, "DGBTRF", " ", m, n, kl, ku);
 			nb = Math.Min(nb, 64);
 
 			if (nb <= 1 || nb > kl)

@@ -53,7 +53,7 @@ namespace Extreme {
                     // norms in work[j] and exact norms in work[n+j], and uses work[2n..] as
                     // scratch for the panel routine.
                     iws = 3 * n + 1;
-                    nb = Z(1, "DGEQRF", " ", m, n, -1, -1);
+                    nb = Ilaenv(1, "DGEQRF", " ", m, n, -1, -1);
                     // For example, n = 100 and nb = 32 give 2*100 + 101*32 = 3432, counting the
                     // two norm vectors plus an (n+1)-by-nb panel workspace.
                     lwkopt = 2 * n + (n + 1) * nb;
@@ -135,11 +135,11 @@ namespace Extreme {
                 sm = m - nfxd - 1;
                 sn = n - nfxd - 1;
                 sminmn = minmn - nfxd - 1;
-                nb = Z(1, "DGEQRF", " ", sm, sn, -1, -1);
+                nb = Ilaenv(1, "DGEQRF", " ", sm, sn, -1, -1);
                 nbmin = 2;
                 nx = 0;
                 if (nb > 1 && nb < sminmn) {
-                    nx = System.Math.Max(0, Z(3, "DGEQRF", " ", sm, sn, -1, -1));
+                    nx = System.Math.Max(0, Ilaenv(3, "DGEQRF", " ", sm, sn, -1, -1));
                     if (nx < sminmn) {
                         minws = 2 * sn + (sn + 1) * nb;
                         iws = System.Math.Max(iws, minws);
@@ -148,7 +148,7 @@ namespace Extreme {
                             // 2*sn + (sn+1)*nb <= lwork is used. If it drops below nbmin, the
                             // blocked branch below is skipped.
                             nb = (lwork - 2 * sn) / (sn + 1);
-                            nbmin = System.Math.Max(2, Z(2, "DGEQRF", " ", sm, sn, -1, -1));
+                            nbmin = System.Math.Max(2, Ilaenv(2, "DGEQRF", " ", sm, sn, -1, -1));
                         }
                     }
                 }
@@ -377,7 +377,7 @@ namespace Extreme {
             int lda = a.LeadingDimension;
             info = 0;
             //    Determine the block size.
-            nb = System.Math.Max(1, Z(1, "DGEBRD", " ", m, n, -1, -1));
+            nb = System.Math.Max(1, Ilaenv(1, "DGEBRD", " ", m, n, -1, -1));
             // The first ldwrkx*nb entries of work hold X (m by nb) and the rest hold Y (n by nb),
             // which is why the optimal size is (m+n)*nb.
             lwkopt = (m + n) * nb;
@@ -400,7 +400,7 @@ namespace Extreme {
             ldwrky = n;
             if (nb > 1 && nb < minmn) {
                 //    Set the crossover point NX.
-                nx = System.Math.Max(nb, Z(3, "DGEBRD", " ", m, n, -1, -1));
+                nx = System.Math.Max(nb, Ilaenv(3, "DGEBRD", " ", m, n, -1, -1));
                 //*
                 //*       Determine when to switch from blocked to unblocked code.
                 //*
@@ -411,7 +411,7 @@ namespace Extreme {
                         //*             Not enough work space for the optimal NB, consider using
                         //*             a smaller block size.
                         //*
-                        nbmin = Z(2, "DGEBRD", " ", m, n, -1, -1);
+                        nbmin = Ilaenv(2, "DGEBRD", " ", m, n, -1, -1);
                         if (lwork >= ((m + n) * nbmin)) {
                             // Uses as many columns as fit. For example, m+n = 300 and lwork = 2000
                             // give nb = 6.
@@ -564,7 +564,7 @@ namespace Extreme {
             int nx = 0;
             int lda = a.LeadingDimension;
             info = 0;
-            nb = Z(1, "DGELQF", " ", m, n, -1, -1);
+            nb = Ilaenv(1, "DGELQF", " ", m, n, -1, -1);
             // The blocked path keeps an ib-by-ib triangular factor in the first columns of an
             // m-row workspace and uses the remainder as scratch, hence m*nb.
             lwkopt = m * nb;
@@ -588,7 +588,7 @@ namespace Extreme {
             iws = m;
             //	Decide the block size.
             if (nb > 1 && nb < k) {
-                nx = System.Math.Max(0, Z(3, "DGELQF", " ", m, n, -1, -1));
+                nx = System.Math.Max(0, Ilaenv(3, "DGELQF", " ", m, n, -1, -1));
                 if (nx < k) {
                     //*
                     //*             Not enough workspace to use optimal NB:  determine the
@@ -601,7 +601,7 @@ namespace Extreme {
                         // nb is reduced to the number of m-length columns that fit in lwork. If
                         // that falls below nbmin, the blocked path is abandoned.
                         nb = lwork / ldwork;
-                        nbmin = System.Math.Max(2, Z(2, "DGELQF", " ", m, n, -1, -1));
+                        nbmin = System.Math.Max(2, Ilaenv(2, "DGELQF", " ", m, n, -1, -1));
                     }
                 }
             }

@@ -92,7 +92,7 @@ namespace Extreme
             //     Determine the block size for this environment
             //
 
-            nb = Z(1, "ZGBTRF", " ", m, n, kl, ku);
+            nb = Ilaenv(1, "ZGBTRF", " ", m, n, kl, ku);
             nb = Math.Min(nb, 64);
             // Blocking pays off only when a block fits within the subdiagonal band; otherwise the
             // unblocked routine is used.

@@ -193,7 +193,7 @@ namespace Extreme
 			}
 
 			// Determine the block size for this environment.
-			nb = Z(1, "ZPOTRF", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1);
+			nb = Ilaenv(1, "ZPOTRF", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1);
 
 			// The unblocked routine is used when the block size is trivial or at least n, since
 			// blocking would then give no gain.

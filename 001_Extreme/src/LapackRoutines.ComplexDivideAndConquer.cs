@@ -76,7 +76,7 @@ namespace Extreme
 
             // smallSize is the largest subproblem solved directly; the splitting below keeps
             // halving until every leaf is no larger than it.
-            smallSize = Z(9, "ZLAED0", " ", 0, 0, 0, 0);
+            smallSize = Ilaenv(9, "ZLAED0", " ", 0, 0, 0, 0);
             intWork[0] = n;
             lastSubProblem = 0;
             levels = 0;

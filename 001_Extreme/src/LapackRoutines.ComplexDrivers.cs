@@ -645,7 +645,7 @@ namespace Extreme
             else if (vr.LeadingDimension < 1 || (wantvr && vr.LeadingDimension < n))
                 info = -10;
             int minwrk = Math.Max(1, 2 * n);
-            int maxwrk = Math.Max(minwrk, n + n * Math.Max(1, Z(1, "ZGEHRD", " ", n, 1, n, 0)));
+            int maxwrk = Math.Max(minwrk, n + n * Math.Max(1, Ilaenv(1, "ZGEHRD", " ", n, 1, n, 0)));
             if (info == 0)
             {
                 work[0] = new DoubleComplex(maxwrk);
@@ -781,7 +781,7 @@ namespace Extreme
             Array1D<DoubleComplex> tauq, Array1D<DoubleComplex> taup, Array1D<DoubleComplex> work, int lwork, out int info)
         {
             info = 0;
-            int nb = Math.Max(1, Z(1, "ZGEBRD", " ", m, n, -1, -1));
+            int nb = Math.Max(1, Ilaenv(1, "ZGEBRD", " ", m, n, -1, -1));
             int lwkopt = (m + n) * nb;
             work[0] = new DoubleComplex(lwkopt);
             bool lquery = lwork == -1;
@@ -812,13 +812,13 @@ namespace Extreme
             if (nb > 1 && nb < minmn)
             {
                 // The crossover point to the unblocked code.
-                nx = Math.Max(nb, Z(3, "ZGEBRD", " ", m, n, -1, -1));
+                nx = Math.Max(nb, Ilaenv(3, "ZGEBRD", " ", m, n, -1, -1));
                 if (nx < minmn)
                 {
                     int ws = (m + n) * nb;
                     if (lwork < ws)
                     {
-                        int nbmin = Z(2, "ZGEBRD", " ", m, n, -1, -1);
+                        int nbmin = Ilaenv(2, "ZGEBRD", " ", m, n, -1, -1);
                         if (lwork >= (m + n) * nbmin)
                             nb = lwork / (m + n);
                         else
@@ -966,7 +966,7 @@ namespace Extreme
             else if (vt.LeadingDimension < 1 || (wntqa && vt.LeadingDimension < n) || (wntqs && vt.LeadingDimension < minmn)
                 || (wntqo && m >= n && vt.LeadingDimension < n))
                 info = -10;
-            int nb = Math.Max(1, Z(1, "ZGEBRD", " ", m, n, -1, -1));
+            int nb = Math.Max(1, Ilaenv(1, "ZGEBRD", " ", m, n, -1, -1));
             int minwrk = 2 * minmn + Math.Max(m, n);
             int maxwrk = Math.Max(minwrk, 2 * minmn + (m + n) * nb);
             if (info == 0)

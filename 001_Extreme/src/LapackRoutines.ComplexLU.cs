@@ -73,7 +73,7 @@ namespace Extreme
                 return;
             }
             if (m == 0 || n == 0) return;
-            int nb = Z(1, "ZGETRF", " ", m, n, -1, -1);
+            int nb = Ilaenv(1, "ZGETRF", " ", m, n, -1, -1);
             int mn = Math.Min(m, n);
             if (nb <= 1 || nb >= mn)
             {
@@ -141,7 +141,7 @@ namespace Extreme
         {
             LinearAlgebraOperations<double, DoubleComplex> ops = Extreme.Mathematics.CoreImplementations.LinearAlgebra;
             info = 0;
-            int nb = Z(1, "ZGETRI", " ", n, -1, -1, -1);
+            int nb = Ilaenv(1, "ZGETRI", " ", n, -1, -1, -1);
             work[0] = new DoubleComplex(n * nb, 0.0);
             bool query = lwork == -1;
             if (n < 0) info = -1;
@@ -165,7 +165,7 @@ namespace Extreme
                 if (lwork < iws)
                 {
                     nb = lwork / ldwork;
-                    nbmin = Math.Max(2, Z(2, "ZGETRI", " ", n, -1, -1, -1));
+                    nbmin = Math.Max(2, Ilaenv(2, "ZGETRI", " ", n, -1, -1, -1));
                 }
             }
             else

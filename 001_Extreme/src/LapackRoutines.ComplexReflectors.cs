@@ -194,7 +194,7 @@ namespace Extreme
         public static void ZGEQRF(int m, int n, Array2D<DoubleComplex> a, Array1D<DoubleComplex> tau, Array1D<DoubleComplex> work, int lwork, out int info)
         {
             info = 0;
-            int nb = Z(1, "ZGEQRF", " ", m, n, -1, -1);
+            int nb = Ilaenv(1, "ZGEQRF", " ", m, n, -1, -1);
             work[0] = new DoubleComplex(n * nb, 0.0);
             bool query = lwork == -1;
             if (m < 0) info = -1;
@@ -219,14 +219,14 @@ namespace Extreme
             int ldwork = n;
             if (nb > 1 && nb < k)
             {
-                nx = Math.Max(0, Z(3, "ZGEQRF", " ", m, n, -1, -1));
+                nx = Math.Max(0, Ilaenv(3, "ZGEQRF", " ", m, n, -1, -1));
                 if (nx < k)
                 {
                     iws = ldwork * nb;
                     if (lwork < iws)
                     {
                         nb = lwork / ldwork;
-                        nbmin = Math.Max(2, Z(2, "ZGEQRF", " ", m, n, -1, -1));
+                        nbmin = Math.Max(2, Ilaenv(2, "ZGEQRF", " ", m, n, -1, -1));
                     }
                 }
             }

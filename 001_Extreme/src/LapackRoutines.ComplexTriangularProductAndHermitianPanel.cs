@@ -236,7 +236,7 @@ namespace Extreme
                 return;
 
             // Determine the block size for this environment.
-            nb = Z(1, "ZLAUUM", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1);
+            nb = Ilaenv(1, "ZLAUUM", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1);
 
             // Blocking gains nothing when the block is one column or covers the whole matrix, so
             // the Level 2 routine handles it.

@@ -382,7 +382,7 @@ namespace Extreme
 			{
 				// The size is capped at 64 so that a block always fits the fixed triangular
 				// factor.
-				blockSize = Math.Min(64, Z(1, "ZUNMQR", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(transpose).ToString(), rows, columns, reflectors, -1));
+				blockSize = Math.Min(64, Ilaenv(1, "ZUNMQR", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(transpose).ToString(), rows, columns, reflectors, -1));
 				workSize = Math.Max(1, workOrder)*blockSize;
 				// The optimal work length is reported even when the call is only a size query.
 				work[0] = new DoubleComplex(workSize);
@@ -409,7 +409,7 @@ namespace Extreme
 				if (workLength < workOrder*blockSize)
 				{
 					blockSize = workLength/workLeadingDimension;
-					minimumBlockSize = Math.Max(2, Z(2, "ZUNMQR", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(transpose).ToString(), rows, columns, reflectors, -1));
+					minimumBlockSize = Math.Max(2, Ilaenv(2, "ZUNMQR", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(transpose).ToString(), rows, columns, reflectors, -1));
 				}
 			}
 
@@ -514,9 +514,9 @@ namespace Extreme
 			{
 				int blockSize;
 				if (left)
-					blockSize = Z(1, "ZUNMQR", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(transpose).ToString(), reflectorCount, columns, reflectorCount, -1);
+					blockSize = Ilaenv(1, "ZUNMQR", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(transpose).ToString(), reflectorCount, columns, reflectorCount, -1);
 				else
-					blockSize = Z(1, "ZUNMQR", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(transpose).ToString(), rows, reflectorCount, reflectorCount, -1);
+					blockSize = Ilaenv(1, "ZUNMQR", Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(side).ToString() + Extreme.Mathematics.LinearAlgebra.Implementation.ManagedLapack.ToLapackChar(transpose).ToString(), rows, reflectorCount, reflectorCount, -1);
 				workSize = Math.Max(1, workOrder)*blockSize;
 				work[0] = new DoubleComplex(workSize);
 			}

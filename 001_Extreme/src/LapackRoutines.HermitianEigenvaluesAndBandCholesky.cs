@@ -91,7 +91,7 @@ namespace Extreme
                     }
                     // The optimal size adds order to the tridiagonal reduction's preferred block
                     // workspace, but is never below the minimum.
-                    optimalWork = Math.Max(minWork, order + Z(1, "ZHETRD", ManagedLapack.ToLapackChar(uplo).ToString(), order,
+                    optimalWork = Math.Max(minWork, order + Ilaenv(1, "ZHETRD", ManagedLapack.ToLapackChar(uplo).ToString(), order,
                         -1, -1, -1));
                     optimalRealWork = minRealWork;
                     optimalIntegerWork = minIntegerWork;
@@ -530,7 +530,7 @@ namespace Extreme
             //
             //     Determine the block size for this environment.
             //
-            blockSize = Z(1, "ZPBTRF", ManagedLapack.ToLapackChar(uplo).ToString(), order, bandwidth, -1, -1);
+            blockSize = Ilaenv(1, "ZPBTRF", ManagedLapack.ToLapackChar(uplo).ToString(), order, bandwidth, -1, -1);
             // The workspace is a fixed 33x32 array, so the block size is capped at 32.
             blockSize = Math.Min(blockSize, 32);
             // Blocking pays off only when a block fits inside the band. Otherwise, and when no

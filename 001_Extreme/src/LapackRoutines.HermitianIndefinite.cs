@@ -366,7 +366,7 @@ namespace Extreme
 							info = -7;
 			if(info == 0)
 			{
-				nb = Z(1, "ZHETRF", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1);
+				nb = Ilaenv(1, "ZHETRF", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1);
 				// Optimal workspace is n * nb. For example, n = 1000 with nb = 64 gives 64000
 				// elements.
 				lwkopt = n * nb;
@@ -390,7 +390,7 @@ namespace Extreme
 						if(!(lwork >= iws))
 						{
 							nb = System.Math.Max(lwork / ldwork, 1);
-							nbmin = System.Math.Max(2, Z(2, "ZHETRF", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1));
+							nbmin = System.Math.Max(2, Ilaenv(2, "ZHETRF", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1));
 						}
 					}
 					else

@@ -293,7 +293,7 @@ namespace Extreme
                     lwkopt = 1;
                 else
                 {
-                    nb = Math.Min(nbmax, Z(1, "ZUNMQL", opts, m, n, k, -1));
+                    nb = Math.Min(nbmax, Ilaenv(1, "ZUNMQL", opts, m, n, k, -1));
                     lwkopt = nw * nb;
                 }
                 work[0] = new DoubleComplex(lwkopt);
@@ -313,7 +313,7 @@ namespace Extreme
                 if (lwork < lwkopt)
                 {
                     nb = lwork / ldwork;
-                    nbmin = Math.Max(2, Z(2, "ZUNMQL", opts, m, n, k, -1));
+                    nbmin = Math.Max(2, Ilaenv(2, "ZUNMQL", opts, m, n, k, -1));
                 }
             }
 
@@ -388,9 +388,9 @@ namespace Extreme
                 string opts = ManagedLapack.ToLapackChar(side).ToString() + ManagedLapack.ToLapackChar(trans).ToString();
                 int nb;
                 if (upper)
-                    nb = left ? Z(1, "ZUNMQL", opts, m - 1, n, m - 1, -1) : Z(1, "ZUNMQL", opts, m, n - 1, n - 1, -1);
+                    nb = left ? Ilaenv(1, "ZUNMQL", opts, m - 1, n, m - 1, -1) : Ilaenv(1, "ZUNMQL", opts, m, n - 1, n - 1, -1);
                 else
-                    nb = left ? Z(1, "ZUNMQR", opts, m - 1, n, m - 1, -1) : Z(1, "ZUNMQR", opts, m, n - 1, n - 1, -1);
+                    nb = left ? Ilaenv(1, "ZUNMQR", opts, m - 1, n, m - 1, -1) : Ilaenv(1, "ZUNMQR", opts, m, n - 1, n - 1, -1);
                 lwkopt = nw * nb;
                 work[0] = new DoubleComplex(lwkopt);
             }

@@ -115,7 +115,7 @@ namespace Extreme
                             // smallSize is the largest subproblem size handled directly rather
                             // than by further division; it also sets the stride of the
                             // compact-form storage used below.
-                            smallSize = Z(9, "DBDSDC", " ", 0, 0, 0, 0);
+                            smallSize = Ilaenv(9, "DBDSDC", " ", 0, 0, 0, 0);
                             do
                             {
                                 // A 1-by-1 matrix only needs its sign moved into the singular
@@ -854,7 +854,7 @@ namespace Extreme
                             // The block size comes from the tuning query. If it is 1 or at least
                             // min(m,n), blocking brings no gain and the unblocked routine does
                             // everything.
-                            optimalBlockSize = Z(1, "DGETRF", " ", a, b, -1, -1);
+                            optimalBlockSize = Ilaenv(1, "DGETRF", " ", a, b, -1, -1);
                             do
                             {
                                 if ((optimalBlockSize <= 1) || (optimalBlockSize >= System.Math.Min(a, b)))
@@ -1026,7 +1026,7 @@ namespace Extreme
             i = 0;
             // The work estimate n*blockSize is written to e[0] before validation, so a workspace
             // query (f = -1) returns it without doing any other work.
-            blockSize = Z(1, "DGETRI", " ", a, -1, -1, -1);
+            blockSize = Ilaenv(1, "DGETRI", " ", a, -1, -1, -1);
             optimalWork = a * blockSize;
             e[0] = optimalWork;
             workspaceQuery = f == -1;
@@ -1080,7 +1080,7 @@ namespace Extreme
                                                 if (f < workSize)
                                                 {
                                                     blockSize = f / ldWork;
-                                                    minBlockSize = System.Math.Max(2, Z(2, "DGETRI", " ", a, -1, -1, -1));
+                                                    minBlockSize = System.Math.Max(2, Ilaenv(2, "DGETRI", " ", a, -1, -1, -1));
                                                 }
                                             } while (false);
                                         }

@@ -373,7 +373,7 @@ namespace Extreme
             if (INFO == 0)
             {
                 // Determine the block size.
-                NB = Math.Min(64, Z(1, "DORMQR",
+                NB = Math.Min(64, Ilaenv(1, "DORMQR",
                           ManagedLapack.ToLapackChar(SIDE).ToString() +
                           ManagedLapack.ToLapackChar(TRANS).ToString(), M, N, K, -1));
                 LWKOPT = Math.Max(1, NW) * NB;
@@ -413,7 +413,7 @@ namespace Extreme
                         // Integer division rounds down. For example, LWORK = 250 with LDWORK = 100
                         // gives NB = 2.
                         NB = LWORK / LDWORK;
-                        NBMIN = Math.Max(2, Z(2, "DORMQR",
+                        NBMIN = Math.Max(2, Ilaenv(2, "DORMQR",
                                         ManagedLapack.ToLapackChar(SIDE).ToString() +
                                         ManagedLapack.ToLapackChar(TRANS).ToString(), M, N, K, -1));
                     }
@@ -587,7 +587,7 @@ namespace Extreme
 
             // The block size is looked up before the arguments are checked, so WORK[0] is written
             // even on the error paths.
-            NB = Z(1, "DORGQR", " ", M, N, K, -1);
+            NB = Ilaenv(1, "DORGQR", " ", M, N, K, -1);
             LWKOPT = Math.Max(1, N) * NB;
             WORK[0] = (double)(LWKOPT);
             LQUERY = LWORK == -1;
@@ -627,7 +627,7 @@ namespace Extreme
             if ((NB > 1) && (NB < K))
             {
                 // Determine when to cross over from blocked to unblocked code.
-                NX = Math.Max(0, Z(3, "DORGQR", " ", M, N, K, -1));
+                NX = Math.Max(0, Ilaenv(3, "DORGQR", " ", M, N, K, -1));
                 // NX is the crossover point. Blocking is used only when more than NX reflectors
                 // remain for it.
                 if (NX < K)
@@ -639,7 +639,7 @@ namespace Extreme
                     {
                         // Reduce NB and determine the minimum value of NB.
                         NB = LWORK / LDWORK;
-                        NBMIN = Math.Max(2, Z(2, "DORGQR", " ", M, N, K, -1));
+                        NBMIN = Math.Max(2, Ilaenv(2, "DORGQR", " ", M, N, K, -1));
                     }
                 }
             }
@@ -738,7 +738,7 @@ namespace Extreme
 
             if (INFO == 0)
             {
-                NB = Z(1, "DORGQR", " ", NH, NH, NH, -1);
+                NB = Ilaenv(1, "DORGQR", " ", NH, NH, NH, -1);
                 LWKOPT = Math.Max(1, NH) * NB;
                 WORK[0] = (double)(LWKOPT);
             }

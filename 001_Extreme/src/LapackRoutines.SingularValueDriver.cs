@@ -112,7 +112,7 @@ namespace Extreme
                 info = -10;
 
             // Workspace: the reduction, the bidiagonal SVD and the generated Q and P'.
-            int nb = Math.Max(1, Z(1, "DGEBRD", " ", m, n, -1, -1));
+            int nb = Math.Max(1, Ilaenv(1, "DGEBRD", " ", m, n, -1, -1));
             int minwrk = wntqn ? 3 * minmn + Math.Max(Math.Max(m, n), 7 * minmn) : 3 * minmn + Math.Max(Math.Max(m, n), 4 * minmn * minmn + 4 * minmn);
             int maxwrk = Math.Max(minwrk, 3 * minmn + (m + n) * nb);
             if (info == 0)
@@ -302,7 +302,7 @@ namespace Extreme
 
             // Workspace scales with M here, not N, because the reflectors are applied from the
             // right to M rows.
-            NB = Z(1, "DORGLQ", " ", M, N, K, -1);
+            NB = Ilaenv(1, "DORGLQ", " ", M, N, K, -1);
             LWKOPT = Math.Max(1, M) * NB;
             WORK[0] = ((double)(LWKOPT));
             LQUERY = LWORK == -1;
@@ -342,7 +342,7 @@ namespace Extreme
             if ((NB > 1) && (NB < K))
             {
                 // Determine when to cross over from blocked to unblocked code.
-                NX = Math.Max(0, Z(3, "DORGLQ", " ", M, N, K, -1));
+                NX = Math.Max(0, Ilaenv(3, "DORGLQ", " ", M, N, K, -1));
                 if (NX < K)
                 {
                     // Determine if workspace is large enough for blocked code.
@@ -352,7 +352,7 @@ namespace Extreme
                     {
                         // Reduce NB and determine the minimum value of NB.
                         NB = LWORK / LDWORK;
-                        NBMIN = Math.Max(2, Z(2, "DORGLQ", " ", M, N, K, -1));
+                        NBMIN = Math.Max(2, Ilaenv(2, "DORGLQ", " ", M, N, K, -1));
                     }
                 }
             }

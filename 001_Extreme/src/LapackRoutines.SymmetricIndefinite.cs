@@ -45,7 +45,7 @@ namespace Extreme
             {
                 // The blocking query returns the panel width; the optimal workspace is one panel
                 // of order rows, e.g. order 1000 and panel 64 give 64000 elements.
-                panelSize = Z(1, "DSYTRF", ManagedLapack.ToLapackChar(triangle).ToString(), order, -1, -1, -1);
+                panelSize = Ilaenv(1, "DSYTRF", ManagedLapack.ToLapackChar(triangle).ToString(), order, -1, -1, -1);
                 optimalWork = order * panelSize;
                 work[0] = ((double)(optimalWork));
             }
@@ -70,7 +70,7 @@ namespace Extreme
                     panelSize = Math.Max(workLength / ldWork, 1);
                     // The second query gives the smallest panel worth blocking; it is never taken
                     // below 2, so a 2 by 2 pivot always fits in a panel.
-                    minPanelSize = Math.Max(2, Z(2, "DSYTRF", ManagedLapack.ToLapackChar(triangle).ToString(), order, -1, -1, -1
+                    minPanelSize = Math.Max(2, Ilaenv(2, "DSYTRF", ManagedLapack.ToLapackChar(triangle).ToString(), order, -1, -1, -1
                     ));
                 }
             }

@@ -457,7 +457,7 @@ namespace Extreme
 
 			if (info == 0)
 			{
-				nb = Z(1, "DSYTRD", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1);
+				nb = Ilaenv(1, "DSYTRD", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1);
 				lwkopt = n * nb;
 				work[0] = lwkopt;
 			}
@@ -480,7 +480,7 @@ namespace Extreme
 			iws = 1;
 			if (nb > 1 && nb < n)
 			{
-				nx = Math.Max(nb, Z(3, "DSYTRD", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1));
+				nx = Math.Max(nb, Ilaenv(3, "DSYTRD", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1));
 				if (nx < n)
 				{
 					ldwork = n;
@@ -491,7 +491,7 @@ namespace Extreme
 						// is dropped altogether if that falls below the minimum block size.
 						// Example: n=100 and lwork=1000 give nb=10.
 						nb = Math.Max(lwork / ldwork, 1);
-						nbmin = Z(2, "DSYTRD", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1);
+						nbmin = Ilaenv(2, "DSYTRD", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1);
 						if (nb < nbmin)
 							nx = n;
 					}
@@ -615,7 +615,7 @@ namespace Extreme
 						lwmin = 2 * n + 1;
 					}
 
-					lopt = Math.Max(lwmin, 2 * n + Z(1, "DSYTRD", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1));
+					lopt = Math.Max(lwmin, 2 * n + Ilaenv(1, "DSYTRD", ManagedLapack.ToLapackChar(uplo).ToString(), n, -1, -1, -1));
 					liopt = liwmin;
 				}
 				work[0] = lopt;

@@ -403,7 +403,7 @@ namespace Extreme
                     lwkopt = 1;
                 else
                 {
-                    nb = Math.Min(nbmax, Z(1, "DORMQL", opts, m, n, k, -1));
+                    nb = Math.Min(nbmax, Ilaenv(1, "DORMQL", opts, m, n, k, -1));
                     lwkopt = nw * nb;
                 }
                 work[0] = lwkopt;
@@ -423,7 +423,7 @@ namespace Extreme
                 if (lwork < lwkopt)
                 {
                     nb = lwork / ldwork;
-                    nbmin = Math.Max(2, Z(2, "DORMQL", opts, m, n, k, -1));
+                    nbmin = Math.Max(2, Ilaenv(2, "DORMQL", opts, m, n, k, -1));
                 }
             }
 
@@ -498,9 +498,9 @@ namespace Extreme
                 string opts = ManagedLapack.ToLapackChar(side).ToString() + ManagedLapack.ToLapackChar(trans).ToString();
                 int nb;
                 if (upper)
-                    nb = left ? Z(1, "DORMQL", opts, m - 1, n, m - 1, -1) : Z(1, "DORMQL", opts, m, n - 1, n - 1, -1);
+                    nb = left ? Ilaenv(1, "DORMQL", opts, m - 1, n, m - 1, -1) : Ilaenv(1, "DORMQL", opts, m, n - 1, n - 1, -1);
                 else
-                    nb = left ? Z(1, "DORMQR", opts, m - 1, n, m - 1, -1) : Z(1, "DORMQR", opts, m, n - 1, n - 1, -1);
+                    nb = left ? Ilaenv(1, "DORMQR", opts, m - 1, n, m - 1, -1) : Ilaenv(1, "DORMQR", opts, m, n - 1, n - 1, -1);
                 lwkopt = nw * nb;
                 work[0] = lwkopt;
             }
@@ -636,7 +636,7 @@ namespace Extreme
                 }
             }
             string options = ManagedLapack.ToLapackChar(uplo).ToString() + ManagedLapack.ToLapackChar(diag).ToString();
-            int nb = Z(1, "DTRTRI", options, n, -1, -1, -1);
+            int nb = Ilaenv(1, "DTRTRI", options, n, -1, -1, -1);
             if (nb <= 1 || nb >= n)
             {
                 O(uplo, diag, n, a, out info);

@@ -100,7 +100,7 @@ namespace Extreme
                 return;
             }
             if (n == 0) return;
-            int nb = Z(1, "DPOTRF", upper ? "U" : "L", n, -1, -1, -1);
+            int nb = Ilaenv(1, "DPOTRF", upper ? "U" : "L", n, -1, -1, -1);
             if (nb <= 1 || nb >= n)
             {
                 Dpotf2(uplo, n, a, out info);
@@ -232,7 +232,7 @@ namespace Extreme
                 return;
             }
             if (n == 0) return;
-            int nb = Z(1, "DLAUUM", upper ? "U" : "L", n, -1, -1, -1);
+            int nb = Ilaenv(1, "DLAUUM", upper ? "U" : "L", n, -1, -1, -1);
             if (nb <= 1 || nb >= n)
             {
                 Dlauu2(uplo, n, a, out info);
@@ -395,7 +395,7 @@ namespace Extreme
                 return;
             }
             if (n == 0) return;
-            int nb = Math.Min(Z(1, "DPBTRF", upper ? "U" : "L", n, kd, -1, -1), nbmax);
+            int nb = Math.Min(Ilaenv(1, "DPBTRF", upper ? "U" : "L", n, kd, -1, -1), nbmax);
             if (nb <= 1 || nb > kd)
             {
                 Dpbtf2(uplo, n, kd, ab, out info);

@@ -36,7 +36,7 @@ namespace Extreme
             if (info == 0)
             {
                 // Workspace requirements.
-                smlsiz = Z(9, "DSTEDC", " ", 0, 0, 0, 0);
+                smlsiz = Ilaenv(9, "DSTEDC", " ", 0, 0, 0, 0);
                 if (n <= 1 || icompz == 0)
                 {
                     liwmin = 1;
@@ -595,7 +595,7 @@ namespace Extreme
             }
             // With n=0 there is nothing to compute, and no workspace is touched.
             if (_a2 == 0) return;
-            _i33 = Z(9, "DLAED0", " ", 0, 0, 0, 0);
+            _i33 = Ilaenv(9, "DLAED0", " ", 0, 0, 0, 0);
             _a9[0] = _a2;
             _i34 = 0;
             _i35 = 0;

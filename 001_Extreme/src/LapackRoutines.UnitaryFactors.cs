@@ -46,7 +46,7 @@ namespace Extreme
             info = 0;
             // Z(1, ...) is the blocking-size lookup; the optimal workspace is n columns times that
             // block size and is reported in work[0] even if validation later fails.
-            nb = Z(1, "ZUNGQR", " ", m, n, k, -1);
+            nb = Ilaenv(1, "ZUNGQR", " ", m, n, k, -1);
             lwkopt = Math.Max(1, n) * nb;
             work[0] = new DoubleComplex(lwkopt);
             // A workLength of -1 marks a workspace-size query: arguments are still checked, but
@@ -102,7 +102,7 @@ namespace Extreme
             {
 
                 // Determine when to cross over from blocked to unblocked code.
-                nx = Math.Max(0, Z(3, "ZUNGQR", " ", m, n, k, -1));
+                nx = Math.Max(0, Ilaenv(3, "ZUNGQR", " ", m, n, k, -1));
                 if (nx < k)
                 {
 
@@ -114,7 +114,7 @@ namespace Extreme
                         // Not enough workspace to use optimal NB: reduce NB and
                         // determine the minimum value of NB.
                         nb = workLength / ldwork;
-                        nbmin = Math.Max(2, Z(2, "ZUNGQR", " ", m, n, k, -1));
+                        nbmin = Math.Max(2, Ilaenv(2, "ZUNGQR", " ", m, n, k, -1));
                     }
                 }
             }
@@ -245,7 +245,7 @@ namespace Extreme
             {
                 // The optimal workspace comes from the block size of the inner QR-based generation
                 // on an nh-by-nh problem.
-                nb = Z(1, "ZUNGQR", " ", nh, nh, nh, -1);
+                nb = Ilaenv(1, "ZUNGQR", " ", nh, nh, nh, -1);
                 lwkopt = Math.Max(1, nh) * nb;
                 work[0] = new DoubleComplex(lwkopt);
             }
@@ -449,7 +449,7 @@ namespace Extreme
             info = 0;
             // As in the column version, the optimal workspace is m rows times the block size and
             // is published before validation.
-            nb = Z(1, "ZUNGLQ", " ", m, n, k, -1);
+            nb = Ilaenv(1, "ZUNGLQ", " ", m, n, k, -1);
             lwkopt = Math.Max(1, m) * nb;
             work[0] = new DoubleComplex(lwkopt);
             lquery = workLength == -1;
@@ -499,7 +499,7 @@ namespace Extreme
             {
 
                 // Determine when to cross over from blocked to unblocked code.
-                nx = Math.Max(0, Z(3, "ZUNGLQ", " ", m, n, k, -1));
+                nx = Math.Max(0, Ilaenv(3, "ZUNGLQ", " ", m, n, k, -1));
                 if (nx < k)
                 {
 
@@ -511,7 +511,7 @@ namespace Extreme
                         // Not enough workspace to use optimal NB: reduce NB and determine the
                         // minimum value of NB.
                         nb = workLength / ldwork;
-                        nbmin = Math.Max(2, Z(2, "ZUNGLQ", " ", m, n, k, -1));
+                        nbmin = Math.Max(2, Ilaenv(2, "ZUNGLQ", " ", m, n, k, -1));
                     }
                 }
             }
@@ -1061,7 +1061,7 @@ namespace Extreme
             {
                 // Determine the block size. nb may be at most NBMAX, where
                 // NBMAX is used to define the local array T.
-                nb = Math.Min(64, Z(1, "ZUNMLQ", string.Concat(ManagedLapack.ToLapackChar(side).ToString(), ManagedLapack.ToLapackChar(trans).ToString()), m, n, k, -1));
+                nb = Math.Min(64, Ilaenv(1, "ZUNMLQ", string.Concat(ManagedLapack.ToLapackChar(side).ToString(), ManagedLapack.ToLapackChar(trans).ToString()), m, n, k, -1));
                 lwkopt = Math.Max(1, nw) * nb;
                 work[0] = new DoubleComplex(lwkopt);
             }
@@ -1093,7 +1093,7 @@ namespace Extreme
                     // Falling back to fewer reflectors per block when work is short; if nb drops
                     // below nbmin the unblocked routine runs instead.
                     nb = workLength / ldwork;
-                    nbmin = Math.Max(2, Z(2, "ZUNMLQ", string.Concat(ManagedLapack.ToLapackChar(side).ToString(), ManagedLapack.ToLapackChar(trans).ToString()), m, n, k, -1));
+                    nbmin = Math.Max(2, Ilaenv(2, "ZUNMLQ", string.Concat(ManagedLapack.ToLapackChar(side).ToString(), ManagedLapack.ToLapackChar(trans).ToString()), m, n, k, -1));
                 }
             }
 

@@ -130,14 +130,14 @@ namespace Extreme
                     }
 
                     // ==== NWR: Recommended deflation window size ====
-                    nwr = LapackRoutines.Z(13, "ZLAQR4", jbcmpz, n, ilo, ihi, lwork);
+                    nwr = LapackRoutines.Ilaenv(13, "ZLAQR4", jbcmpz, n, ilo, ihi, lwork);
                     // Keep the window at least 2 wide, and no wider than the active block or a
                     // third of N. For example, N = 30 caps it at (30 - 1) / 3 = 9.
                     nwr = Math.Max(2, nwr);
                     nwr = Math.Min(ihi - ilo + 1, Math.Min((n - 1) / 3, nwr));
 
                     // ==== NSR: The number of simultaneous shifts ====
-                    nsr = LapackRoutines.Z(15, "ZLAQR4", jbcmpz, n, ilo, ihi, lwork);
+                    nsr = LapackRoutines.Ilaenv(15, "ZLAQR4", jbcmpz, n, ilo, ihi, lwork);
                     // Cap the shift count by the active block and by (N + 6) / 9, the largest
                     // count whose sweep workspace fits inside H. N = 30 gives at most 4 shifts.
                     nsr = Math.Min(nsr, Math.Min((n + 6) / 9, ihi - ilo));
@@ -159,17 +159,17 @@ namespace Extreme
                     }
 
                     // ==== NMIN: Crossover point for the small-matrix routine ====
-                    nmin = Z(12, "ZLAQR4", jbcmpz, n, ilo, ihi, lwork);
+                    nmin = Ilaenv(12, "ZLAQR4", jbcmpz, n, ilo, ihi, lwork);
                     // Never let the crossover fall below the order at which the small-matrix path
                     // was already taken above.
                     nmin = Math.Max(11, nmin);
 
                     // ==== NIBBLE: Crossover point for skipping a QR sweep ====
-                    nibble = Z(14, "ZLAQR4", jbcmpz, n, ilo, ihi, lwork);
+                    nibble = Ilaenv(14, "ZLAQR4", jbcmpz, n, ilo, ihi, lwork);
                     nibble = Math.Max(0, nibble);
 
                     // ==== KACC22: Accumulation of reflections in the sweep ====
-                    kacc22 = Z(16, "ZLAQR4", jbcmpz, n, ilo, ihi, lwork);
+                    kacc22 = Ilaenv(16, "ZLAQR4", jbcmpz, n, ilo, ihi, lwork);
                     kacc22 = Math.Max(0, kacc22);
                     kacc22 = Math.Min(2, kacc22);
 
@@ -606,7 +606,7 @@ namespace Extreme
             O(MatrixTriangle.Both, jw, jw, DoubleComplex.Zero, DoubleComplex.One, v);
 
             // ==== Schur factorization of the window ====
-            nmin = LapackRoutines.Z(12, "ZLAQR3", "SV", jw, 1, jw, lwork);
+            nmin = LapackRoutines.Ilaenv(12, "ZLAQR3", "SV", jw, 1, jw, lwork);
             if (jw > nmin)
             {
                 O(true, true, jw, 1, jw, t, sh.From(kwtop), 1, jw, v, work, lwork, out infqr);

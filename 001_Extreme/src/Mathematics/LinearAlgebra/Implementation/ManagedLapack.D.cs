@@ -40,7 +40,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 coreOperations.LUInvert(n, a, ipiv, out info);
             else
             {
-                int nb = LapackRoutines.Z(1, "DGETRI", " ", n, -1, -1, -1);
+                int nb = LapackRoutines.Ilaenv(1, "DGETRI", " ", n, -1, -1, -1);
                 int lwork = n * nb;
                 RealVector work = new RealVector(lwork);
 
@@ -70,7 +70,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 coreOperations.QRDecompose(m, n, a, tau, out info);
             else
             {
-                int nb = LapackRoutines.Z(1,
+                int nb = LapackRoutines.Ilaenv(1,
                     "DGEQRF", " ", m, n, -1, -1);
                 int lwork = n * nb;
                 RealVector work = new RealVector(lwork);
@@ -96,7 +96,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 lwork = 1;
             else
             {
-                int nb = LapackRoutines.Z(1,
+                int nb = LapackRoutines.Ilaenv(1,
                     "DGEQRF", " ", m, n, -1, -1);
 
                 // The pivoted QR workspace is 2n plus (n + 1) blocks; for example, n = 10 and nb =
@@ -115,7 +115,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             // delegation.
             Boolean left = side == MatrixOperationSide.Left;
 
-            int nb = Math.Min(64, LapackRoutines.Z(1, "DORMQR",
+            int nb = Math.Min(64, LapackRoutines.Ilaenv(1, "DORMQR",
                 ToLapackChar(side).ToString() + ToLapackChar(trans).ToString(), m, n, k, -1));
             int nw = left ? n : m;
             nw = Math.Max(1, nw);
@@ -380,7 +380,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         public override void SymmetricDecompose(
             MatrixTriangle storageTriangle, int n, RealMatrix a, IntVector ipiv, out int info)
         {
-            int nb = LapackRoutines.Z(1, "DSYTRF",
+            int nb = LapackRoutines.Ilaenv(1, "DSYTRF",
                 ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1);
             int lwork = n * nb;
             RealVector work = new RealVector(lwork);
@@ -435,7 +435,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
 
                 // The workspace is raised to hold at least 2n plus the DSYTRD block size needed by
                 // the tridiagonal reduction.
-                lwork = Math.Max(lwork, 2 * n + LapackRoutines.Z(1, "DSYTRD",
+                lwork = Math.Max(lwork, 2 * n + LapackRoutines.Ilaenv(1, "DSYTRD",
                             ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1));
             }
 

@@ -58,7 +58,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         {
             // Workspace is n times the block size reported for ZGETRI, so blocked inversion has
             // room for nb columns of n entries.
-            int nb = LapackRoutines.Z(1, "ZGETRI", " ", n, -1, -1, -1);
+            int nb = LapackRoutines.Ilaenv(1, "ZGETRI", " ", n, -1, -1, -1);
             int lwork = n * nb;
             ComplexVector work = new ComplexVector(lwork);
 
@@ -84,7 +84,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         {
             // The workspace is sized from the block size for ZGEQRF rather than from a workspace
             // query: n columns times nb.
-            int nb = LapackRoutines.Z(1, "ZGEQRF", " ", m, n, -1, -1);
+            int nb = LapackRoutines.Ilaenv(1, "ZGEQRF", " ", m, n, -1, -1);
             int lwork = n * nb;
             ComplexVector work = new ComplexVector(lwork);
 
@@ -100,7 +100,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             int nw = (side == MatrixOperationSide.Left) ? n : m;
             // The block size is capped at 64 and the side and transpose characters are passed as
             // the option string.
-            int nb = Math.Min(64, LapackRoutines.Z(1, "ZUNMQR",
+            int nb = Math.Min(64, LapackRoutines.Ilaenv(1, "ZUNMQR",
                 ToLapackChar(side).ToString() + ToLapackChar(trans).ToString(), m, n, k, -1));
             // nw is raised to at least 1 so an empty C still gets a nonempty workspace; for
             // example, with n = 0 on the left and nb = 32, lwork is 32.
@@ -173,7 +173,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         {
             // The block size for the Hermitian factorization depends on which triangle is stored,
             // so that character is passed as the option string.
-            int nb = LapackRoutines.Z(1, "ZHETRF",
+            int nb = LapackRoutines.Ilaenv(1, "ZHETRF",
                 ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1);
             int lwork = n * nb;
             ComplexVector work = new ComplexVector(lwork);

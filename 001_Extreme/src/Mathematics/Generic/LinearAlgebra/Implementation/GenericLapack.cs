@@ -52,7 +52,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 		{
 			// The workspace is sized as n times the block size that Ilaenv suggests for the
 			// routine named in the string.
-			int blockSize = GenericLapackRoutines<T>.Z(1, "ZGETRI", " ", n, -1, -1, -1);
+			int blockSize = GenericLapackRoutines<T>.Ilaenv(1, "ZGETRI", " ", n, -1, -1, -1);
 			int lwork = n * blockSize;
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(lwork);
 			GenericLapackRoutines<T>.Getri(n, a, ipiv, work, lwork, out info);
@@ -67,7 +67,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 
 		public override void QRDecompose(int m, int n, Array2D<Complex<T>> a, Array1D<Complex<T>> tau, out int info)
 		{
-			int blockSize = GenericLapackRoutines<T>.Z(1, "ZGEQRF", " ", m, n, -1, -1);
+			int blockSize = GenericLapackRoutines<T>.Ilaenv(1, "ZGEQRF", " ", m, n, -1, -1);
 			int lwork = n * blockSize;
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(lwork);
 			GenericLapackRoutines<T>.Geqrf(m, n, a, tau, work, lwork, out info);
@@ -81,7 +81,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			string options = ManagedLapack.ToLapackChar(side).ToString() + ManagedLapack.ToLapackChar(trans).ToString();
 			// The block size is capped at 64. Max(1, order) then keeps the buffer non-empty when
 			// the order is zero.
-			int blockSize = System.Math.Min(64, GenericLapackRoutines<T>.Z(1, "ZUNMQR", options, m, n, k, -1));
+			int blockSize = System.Math.Min(64, GenericLapackRoutines<T>.Ilaenv(1, "ZUNMQR", options, m, n, k, -1));
 			int lwork = System.Math.Max(1, order) * blockSize;
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(lwork);
 			GenericLapackRoutines<T>.O(side, trans, m, n, k, a, tau, c, work, lwork, out info);
@@ -128,7 +128,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 
 		public override void HermitianDecompose(MatrixTriangle storageTriangle, int n, Array2D<Complex<T>> a, Array1D<int> ipiv, out int info)
 		{
-			int blockSize = GenericLapackRoutines<T>.Z(1, "ZHETRF", ManagedLapack.ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1);
+			int blockSize = GenericLapackRoutines<T>.Ilaenv(1, "ZHETRF", ManagedLapack.ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1);
 			int lwork = n * blockSize;
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(lwork);
 			GenericLapackRoutines<T>.O(storageTriangle, n, a, ipiv, work, lwork, out info);
@@ -287,7 +287,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			}
 			else
 			{
-				int blockSize = GenericLapackRoutines<T>.Z(1, "DGETRI", " ", n, -1, -1, -1);
+				int blockSize = GenericLapackRoutines<T>.Ilaenv(1, "DGETRI", " ", n, -1, -1, -1);
 				int lwork = n * blockSize;
 				Array1D<T> work = new Array1D<T>(lwork);
 				GenericLapackRoutines<T>.Getri(n, a, ipiv, work, lwork, out info);
@@ -311,7 +311,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			}
 			else
 			{
-				int blockSize = GenericLapackRoutines<T>.Z(1, "DGEQRF", " ", m, n, -1, -1);
+				int blockSize = GenericLapackRoutines<T>.Ilaenv(1, "DGEQRF", " ", m, n, -1, -1);
 				int lwork = n * blockSize;
 				Array1D<T> work = new Array1D<T>(lwork);
 				GenericLapackRoutines<T>.Geqrf(m, n, a, tau, work, lwork, out info);
@@ -335,7 +335,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 				}
 				else
 				{
-					int blockSize = GenericLapackRoutines<T>.Z(1, "DGEQRF", " ", m, n, -1, -1);
+					int blockSize = GenericLapackRoutines<T>.Ilaenv(1, "DGEQRF", " ", m, n, -1, -1);
 					// For n = 10 and a block size of 32, this gives 2 * 10 + 11 * 32 = 372.
 					lwork = 2 * n + (n + 1) * blockSize;
 				}
@@ -351,7 +351,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			// value.
 			trans &= Operations<T>.TransposeMask;
 			string options = ManagedLapack.ToLapackChar(side).ToString() + ManagedLapack.ToLapackChar(trans).ToString();
-			int blockSize = System.Math.Min(64, GenericLapackRoutines<T>.Z(1, "DORMQR", options, m, n, k, -1));
+			int blockSize = System.Math.Min(64, GenericLapackRoutines<T>.Ilaenv(1, "DORMQR", options, m, n, k, -1));
 			// Here the block size is computed before the order. The result is the same as in the
 			// complex version.
 			int order = side == MatrixOperationSide.Left ? n : m;
@@ -362,7 +362,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 
 		public override void SymmetricDecompose(MatrixTriangle storageTriangle, int n, Array2D<T> a, Array1D<int> ipiv, out int info)
 		{
-			int blockSize = GenericLapackRoutines<T>.Z(1, "DSYTRF", ManagedLapack.ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1);
+			int blockSize = GenericLapackRoutines<T>.Ilaenv(1, "DSYTRF", ManagedLapack.ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1);
 			int lwork = n * blockSize;
 			Array1D<T> work = new Array1D<T>(lwork);
 			GenericLapackRoutines<T>.O(storageTriangle, n, a, ipiv, work, lwork, out info);
@@ -570,7 +570,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 				}
 				// The length is raised, if needed, to 2n plus the DSYTRD block size, so the
 				// tridiagonal reduction has room for its blocked path.
-				lwork = System.Math.Max(lwork, 2 * n + GenericLapackRoutines<T>.Z(1, "DSYTRD", ManagedLapack.ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1));
+				lwork = System.Math.Max(lwork, 2 * n + GenericLapackRoutines<T>.Ilaenv(1, "DSYTRD", ManagedLapack.ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1));
 			}
 			Array1D<int> iwork = new Array1D<int>(liwork);
 			Array1D<T> work = new Array1D<T>(lwork);
