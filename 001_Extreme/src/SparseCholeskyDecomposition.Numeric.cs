@@ -10,11 +10,11 @@ namespace Extreme
     /// triangle: the parent of column j is the first row below j with a nonzero in column j of the
     /// Cholesky factor (-1 for a root).
     /// </summary>
-    internal sealed class PQ
+    internal sealed class EliminationTree
     {
         private readonly int[] parent;
 
-        public PQ(int n, CompressedColumnPattern upper)
+        public EliminationTree(int n, CompressedColumnPattern upper)
         {
             parent = new int[n];
             var ancestor = new int[n];
@@ -84,7 +84,7 @@ namespace Extreme
         /// The number of nonzeros in each column of the Cholesky factor of the matrix of order
         /// <paramref name="n"/> whose lower triangle has the pattern <paramref name="lower"/>.
         /// </summary>
-        internal static int[] YF(int n, int m, CompressedColumnPattern lower, PQ tree)
+        internal static int[] YF(int n, int m, CompressedColumnPattern lower, EliminationTree tree)
         {
             // Column k of the upper triangle is row k of the lower one.
             CompressedColumnPattern upper = lower.dpj(n, m);
@@ -104,7 +104,7 @@ namespace Extreme
         /// <summary>
         /// The numeric step alone, into a factor laid out elsewhere with the same tree and ordering.
         /// </summary>
-        internal bool TryNumeric(Permutation permutation, SparseCompressedColumnMatrix<A> factor, PQ tree)
+        internal bool TryNumeric(Permutation permutation, SparseCompressedColumnMatrix<A> factor, EliminationTree tree)
         {
             Permutation = permutation;
             aaq = factor;

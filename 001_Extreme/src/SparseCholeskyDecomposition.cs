@@ -10,7 +10,7 @@ namespace Extreme
     {
         private A O;
         private SparseCompressedColumnMatrix<A> aaq;
-        private PQ aar;
+        private EliminationTree aar;
         private VCB<int> aas;
         private bool[] aat;
 
@@ -46,7 +46,7 @@ namespace Extreme
             // Applies the inverse fill-reducing permutation so that elimination runs in permuted
             // order.
             CompressedColumnPattern permuted = pattern.dpk(rc, Permutation.GetInverse());
-            aar = new PQ(rc, permuted);
+            aar = new EliminationTree(rc, permuted);
             int[] array = YF(rc, rc, 
                 permuted.dpj(rc, rc), aar);
             // The factor's sparsity pattern is fixed here with the column counts from the

@@ -15,7 +15,7 @@ namespace Extreme {
         int averageNumberOfNonZerosPerColumn;
         SparseSingularLUDecomposition basisMatrixLU;
         SparseCompressedColumnMatrix basisMatrix;
-        LS E;
+        EtaFile E;
         int singularityCounter;
         double etaTolerance = 1.0;
 
@@ -132,7 +132,7 @@ namespace Extreme {
             // the count capped at 10. For example, a count of 2 divides the limit by 3.
             set_HB(Math.Min(LinearProgram.alj + basisDimension / LinearProgram.alk, 1800) / (1 + Math.Min(10, singularityCounter)));
             if (E == null)
-                E = new LS(get_HB() + 2, (double)sparseBasis.NonzeroCount / (double)sparseBasis.ColumnCount);
+                E = new EtaFile(get_HB() + 2, (double)sparseBasis.NonzeroCount / (double)sparseBasis.ColumnCount);
             else
                 E.O();
 
@@ -261,14 +261,14 @@ namespace Extreme {
         /// Eta file in compressed-column form. C[k]..C[k+1] bounds column k's entries, and R[k] is
         /// its pivot row.
         /// </summary>
-        class LS {
+        class EtaFile {
             double[] etaValues;
             int[] etaIndices;
             int[] R;
             int[] C;
             int numberOfColumns;
 
-            public LS(int basisDimension, double avgNonZerosPerLInvColumn) {
+            public EtaFile(int basisDimension, double avgNonZerosPerLInvColumn) {
                 // Initial capacity is a guess. Appending grows the arrays on demand.
                 int r = (int)(basisDimension * (2 + avgNonZerosPerLInvColumn)); //2 +is safe m is row count
                 etaValues = new double[r];

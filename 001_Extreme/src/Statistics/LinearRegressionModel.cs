@@ -76,7 +76,7 @@ namespace Extreme.Statistics
             : base(data, dependentVariable, independentVariables, 3)
         {
             this.YF =
-                CW.O(data, dependentVariable, independentVariables, false, null);
+                ModelColumns.Create(data, dependentVariable, independentVariables, false, null);
         }
 
         /// <summary>
@@ -93,7 +93,7 @@ namespace Extreme.Statistics
             string[] independentNames;
             UnivariateModel.ParseFormula(formula, out dependentName, out independentNames);
             this.YF =
-                CW.O(data, dependentName, independentNames, false, null);
+                ModelColumns.Create(data, dependentName, independentNames, false, null);
         }
 
 

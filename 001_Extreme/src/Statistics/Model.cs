@@ -18,7 +18,7 @@ namespace Extreme.Statistics
         protected IDataFrame dataFrame;
 
         /// <summary>Which columns of <see cref="dataFrame"/> the model reads, if it was built from one.</summary>
-        internal CW YF;
+        internal ModelColumns YF;
 
         /// <summary>
         /// Initializes a model that takes at most the given numbers of dependent and independent

@@ -2,13 +2,13 @@ using Extreme.Mathematics.Generic.LinearAlgebra;
 
 namespace Extreme.Mathematics.LinearAlgebra {
     partial class SparseCholeskyDecomposition {
-        private PQ tree;
+        private EliminationTree tree;
 
         /// <summary>
         /// The column counts of L, from the generic sparse Cholesky's elimination analysis.
         /// </summary>
         private int[] SymbolicL(int n, int m, CompressedColumnPattern lower, Eliminator eliminator) {
-            tree = new PQ(n, lower.dpj(n, m));
+            tree = new EliminationTree(n, lower.dpj(n, m));
             return SparseCholeskyDecomposition<double>.YF(n, m, lower, tree);
         }
 

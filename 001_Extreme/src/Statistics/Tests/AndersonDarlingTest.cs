@@ -23,11 +23,11 @@ namespace Extreme.Statistics.Tests
         /// Approximate null distribution of the statistic for a sample of the given length, used
         /// only for p-values.
         /// </summary>
-        class MCB : ContinuousDistribution
+        class AndersonDarlingDistribution : ContinuousDistribution
         {
             private int length;
 
-            public MCB(int length)
+            public AndersonDarlingDistribution(int length)
             {
                 this.length = length;
             }
@@ -202,7 +202,7 @@ namespace Extreme.Statistics.Tests
             int sampleLength = Sample.Length;
             // The reference distribution depends on the sample length, so it is rebuilt on every
             // calculation.
-            Distribution = new MCB(sampleLength);
+            Distribution = new AndersonDarlingDistribution(sampleLength);
 
             double result = 0;
 

@@ -262,7 +262,7 @@ namespace Extreme.Statistics.Tests
 
             // The null distribution depends on the sizes and on the tie correction, so it is
             // rebuilt on every calculation.
-            Distribution = new WX(Sample1.Length, Sample2.Length, exactness, tieCorrection);
+            Distribution = new MannWhitneyDistribution(Sample1.Length, Sample2.Length, exactness, tieCorrection);
 
             return u;
         }
@@ -271,7 +271,7 @@ namespace Extreme.Statistics.Tests
         /// Null distribution of U: exact tables for small samples without ties, and a normal
         /// approximation otherwise.
         /// </summary>
-        private class WX : ContinuousDistribution
+        private class MannWhitneyDistribution : ContinuousDistribution
         {
             private int n1, n2;
             private int nn;
@@ -284,7 +284,7 @@ namespace Extreme.Statistics.Tests
             private double[] pTable;
             private double totalCount;
 
-            public WX(int n1, int n2, Exactness method, double tieCorrection)
+            public MannWhitneyDistribution(int n1, int n2, Exactness method, double tieCorrection)
             {
                 this.n1 = n1;
                 this.n2 = n2;

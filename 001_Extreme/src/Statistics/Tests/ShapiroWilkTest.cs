@@ -17,13 +17,13 @@ namespace Extreme.Statistics.Tests
         /// <summary>
         /// Approximate null distribution of W, using separate fits for n = 3, 4..11 and 12..5000.
         /// </summary>
-        class NCB : ContinuousDistribution
+        class ShapiroWilkDistribution : ContinuousDistribution
         {
             int length;
             double normalizingConst = 1;
             double correctionConst = 0;
 
-            public NCB(int length)
+            public ShapiroWilkDistribution(int length)
             {
                 this.length = length;
 
@@ -249,7 +249,7 @@ namespace Extreme.Statistics.Tests
             double xy1 = ((x1x2fac - x1x2) * (x1x2fac + x1x2)) / (x1 * y1);
             result = 1 - xy1;
 
-            Distribution = new NCB(n);
+            Distribution = new ShapiroWilkDistribution(n);
 
             return result;
         }

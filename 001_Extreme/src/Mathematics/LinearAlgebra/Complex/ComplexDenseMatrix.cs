@@ -82,7 +82,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
         }
 
         /// <summary>
-        /// The storage as the decompositions (IQ) read and write it.
+        /// The storage as the decompositions (DenseComplexCholeskyDecomposition) read and write it.
         /// </summary>
         internal Array2D<DoubleComplex> Data
         {

@@ -974,7 +974,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
 		internal Array1D<DoubleComplex> Data
 		{
 			// The elements from the first one on, for the contiguous vectors the decompositions
-			// (IQ) solve in place.
+			// (DenseComplexCholeskyDecomposition) solve in place.
 			get { return new Array1D<DoubleComplex>(storage.Values, storage.Offset); }
 			set { storage = new ArraySlice<DoubleComplex>(value.Values, value.Offset, 1); }
 		}

@@ -974,7 +974,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Complex
         /// <inheritdoc/>
         public override ComplexCholeskyDecomposition GetCholeskyDecomposition(bool overwriteMatrix)
         {
-            return new IQ(this, overwriteMatrix);
+            return new DenseComplexCholeskyDecomposition(this, overwriteMatrix);
         }
 
         /// <inheritdoc/>

@@ -10,14 +10,14 @@ namespace Extreme.Statistics
     /// The columns a model reads from a data frame: the response, the features (in the order
     /// given) and the optional weights.
     /// </summary>
-    internal sealed class CW
+    internal sealed class ModelColumns
     {
         private readonly string response;
         private readonly string[] features;
         private readonly bool addConstant;
         private readonly string weights;
 
-        private CW(string response, string[] features, bool addConstant, string weights)
+        private ModelColumns(string response, string[] features, bool addConstant, string weights)
         {
             this.response = response;
             this.features = features;
@@ -30,7 +30,7 @@ namespace Extreme.Statistics
         /// column, the feature columns, whether a constant column comes first, and the weight
         /// column (none when <see langword="null"/>). Every named column must exist.
         /// </summary>
-        public static CW O(IDataFrame data, string response, string[] features, bool addConstant, string weights)
+        public static ModelColumns Create(IDataFrame data, string response, string[] features, bool addConstant, string weights)
         {
             if (ReferenceEquals(data, null))
                 throw new ArgumentNullException("data");
@@ -41,7 +41,7 @@ namespace Extreme.Statistics
                 data.GetColumn(name);
             if (weights != null)
                 data.GetColumn(weights);
-            return new CW(response, (string[])features.Clone(), addConstant, weights);
+            return new ModelColumns(response, (string[])features.Clone(), addConstant, weights);
         }
 
         /// <summary>The number of columns of the feature matrix.</summary>

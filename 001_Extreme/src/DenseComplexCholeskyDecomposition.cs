@@ -10,14 +10,14 @@ using Extreme.Mathematics.LinearAlgebra.Complex;
 
 namespace Extreme
 {
-    internal sealed class IQ :
+    internal sealed class DenseComplexCholeskyDecomposition :
         ComplexCholeskyDecomposition
     {
-        public IQ(ComplexHermitianMatrix a) : this(a, false)
+        public DenseComplexCholeskyDecomposition(ComplexHermitianMatrix a) : this(a, false)
         {
         }
 
-        public IQ(ComplexHermitianMatrix a, bool overwrite) : base(a, overwrite)
+        public DenseComplexCholeskyDecomposition(ComplexHermitianMatrix a, bool overwrite) : base(a, overwrite)
         {
             if (object.ReferenceEquals(a, null))
                 throw new ArgumentNullException("matrix");
