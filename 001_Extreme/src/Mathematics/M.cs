@@ -3,7 +3,7 @@ namespace Extreme.Mathematics
     /// <summary>
     /// Mathematical constants used by the curves.
     /// </summary>
-    internal static class M
+    internal static class MathConstants
     {
         /// <summary>The square root of 2.</summary>
         public const double Sqrt2 = 1.4142135623730950488016887242097;

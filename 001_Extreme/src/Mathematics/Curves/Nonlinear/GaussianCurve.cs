@@ -36,7 +36,7 @@ namespace Extreme.Mathematics.Curves.Nonlinear
 			x = (x - b)/c;
 			// The factor sqrt(2)/(c*sqrt(pi)) normalizes the peak so that Area is the integral
 			// above the offset.
-			return a + A*M.Sqrt2/(c*M.SqrtPi)*System.Math.Exp(-2*x*x);
+			return a + A*MathConstants.Sqrt2/(c*MathConstants.SqrtPi)*System.Math.Exp(-2*x*x);
 		}
 
         /// <summary>
@@ -51,7 +51,7 @@ namespace Extreme.Mathematics.Curves.Nonlinear
 			double A = Parameters[3];
 			x = (x - b)/c;
 			// Chain rule on exp(-2u^2) with u = (x-b)/c gives -4u/c times the peak term.
-			return -4.0*x*A*M.Sqrt2/(c*c*M.SqrtPi)*System.Math.Exp(-2*x*x);
+			return -4.0*x*A*MathConstants.Sqrt2/(c*c*MathConstants.SqrtPi)*System.Math.Exp(-2*x*x);
 		}
 
 		/// <summary>
@@ -76,7 +76,7 @@ namespace Extreme.Mathematics.Curves.Nonlinear
 			double A = Parameters[3];
 			x = (x - b)/c;
 			// v is the peak term without the area, shared by the last three derivatives.
-			double v = M.Sqrt2/(c*M.SqrtPi)*System.Math.Exp(-2*x*x);
+			double v = MathConstants.Sqrt2/(c*MathConstants.SqrtPi)*System.Math.Exp(-2*x*x);
 			derivatives[0] = 1.0;
 			derivatives[1] = 4*x*A*v/c;
 			// Width enters both the exponent and the normalizing factor, which gives the (4u^2 -
@@ -191,12 +191,12 @@ namespace Extreme.Mathematics.Curves.Nonlinear
 		{
 			get
 			{
-				return Area*M.Sqrt2/(Width*M.SqrtPi);
+				return Area*MathConstants.Sqrt2/(Width*MathConstants.SqrtPi);
 			}
 
 			set
 			{
-				Parameters[3] = value*Width*M.SqrtPi/M.Sqrt2;
+				Parameters[3] = value*Width*MathConstants.SqrtPi/MathConstants.Sqrt2;
 			}
 		}
 	}

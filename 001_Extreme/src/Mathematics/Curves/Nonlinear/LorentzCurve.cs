@@ -58,7 +58,7 @@ namespace Extreme.Mathematics.Curves.Nonlinear
 			double y = x*x;
 			// A/(pi/2) * c/(4y + c^2) integrates to A over the whole line, so Area is the integral
 			// above the offset.
-			return a + (A/M.PiOverTwo)*(c/(4*y + c*c));
+			return a + (A/MathConstants.PiOverTwo)*(c/(4*y + c*c));
 		}
 
 		/// <summary>
@@ -127,7 +127,7 @@ namespace Extreme.Mathematics.Curves.Nonlinear
 			double y = x*x;
 
 			// yy folds in the 1/(pi/2) factor, so each derivative below carries the normalization.
-			double yy = 1/((4*y + c*c)*M.PiOverTwo);
+			double yy = 1/((4*y + c*c)*MathConstants.PiOverTwo);
 
 			derivatives[0] = 1.0;
 			derivatives[1] = 8*x*yy;
@@ -249,12 +249,12 @@ namespace Extreme.Mathematics.Curves.Nonlinear
 			get
 			{
 				// Peak height is 2A/(pi*c): for A = pi and c = 2 the height is 1.
-				return Area/(Width*M.PiOverTwo);
+				return Area/(Width*MathConstants.PiOverTwo);
 			}
 
 			set
 			{
-				Parameters[3] = value*Width*M.PiOverTwo;
+				Parameters[3] = value*Width*MathConstants.PiOverTwo;
 			}
 		}
 	}
