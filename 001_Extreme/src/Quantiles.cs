@@ -219,7 +219,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
         public abstract int Rank(T tolerance);
 
-        internal BE<T> metaData = BE<T>.cp;
+        internal OperatorLabels<T> metaData = OperatorLabels<T>.None;
 
         /// <summary>
         /// Zero rows or columns are allowed; only negative counts are rejected.
@@ -516,10 +516,10 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // The result keeps the right-hand side's labels. Only when its column labels are
             // missing does it take this matrix's column labels for a transposed solve, or its row
             // labels otherwise, as replacement row labels.
-            if (rightMetaData.get_Z() == null) {
+            if (rightMetaData.get_ColumnIndex() == null) {
                 var asMatrix = this as Matrix<T>;
                 if (asMatrix != null) {
-                    rightMetaData = rightMetaData.EB(operation.IsTransposed() ?
+                    rightMetaData = rightMetaData.WithRowIndex(operation.IsTransposed() ?
                         asMatrix.ColumnIndex : asMatrix.RowIndex);
                 }
             }
@@ -623,16 +623,16 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
         public Extreme.Collections.IIndex RowIndex
         {
-            get { return metaData.get_V(); }
+            get { return metaData.get_RowIndex(); }
             // The labels are held in one metadata object; setting either index replaces it through
-            // EB or FB rather than changing it in place.
-            set { metaData = metaData.EB(value); }
+            // WithRowIndex or WithColumnIndex rather than changing it in place.
+            set { metaData = metaData.WithRowIndex(value); }
         }
 
         public Extreme.Collections.IIndex ColumnIndex
         {
-            get { return metaData.get_Z(); }
-            set { metaData = metaData.FB(value); }
+            get { return metaData.get_ColumnIndex(); }
+            set { metaData = metaData.WithColumnIndex(value); }
         }
     }
 }

@@ -1289,7 +1289,7 @@ namespace Extreme.Mathematics.Generic
         /// Checks the result of an operation whose shape is that of <paramref name="matrix"/>,
         /// and returns the labels that the result takes over from it.
         /// </summary>
-        internal static BE<T> PrepareResult<T1, T2>(ref Matrix<T> matrix, ref Vector<T2> vector, ResultKind kind, ref Matrix<T> result)
+        internal static OperatorLabels<T> PrepareResult<T1, T2>(ref Matrix<T> matrix, ref Vector<T2> vector, ResultKind kind, ref Matrix<T> result)
         {
             if (!ReferenceEquals(result, null))
                 matrix.YF("matrix", result, "result");
@@ -1299,7 +1299,7 @@ namespace Extreme.Mathematics.Generic
         /// <summary>
         /// The one-operand form of <see cref="PrepareResult"/>.
         /// </summary>
-        internal static BE<T> YF(ref Matrix<T> matrix, ref Matrix<T> result)
+        internal static OperatorLabels<T> YF(ref Matrix<T> matrix, ref Matrix<T> result)
         {
             if (!ReferenceEquals(result, null))
                 matrix.YF("matrix", result, "result");
@@ -1309,7 +1309,7 @@ namespace Extreme.Mathematics.Generic
         /// <summary>
         /// Gives the result of an operation the labels of its operand.
         /// </summary>
-        internal Matrix<T> FinishResult(BE<T> metaData)
+        internal Matrix<T> FinishResult(OperatorLabels<T> metaData)
         {
             this.metaData = metaData;
             return this;
@@ -1318,7 +1318,7 @@ namespace Extreme.Mathematics.Generic
         /// <summary>
         /// The same as <see cref="FinishResult"/>.
         /// </summary>
-        internal Matrix<T> YF(BE<T> metaData)
+        internal Matrix<T> YF(OperatorLabels<T> metaData)
         {
             return FinishResult(metaData);
         }

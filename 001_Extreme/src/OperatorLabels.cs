@@ -7,52 +7,52 @@ namespace Extreme
     /// The labels of the rows and columns of a matrix or other linear operator. Instances do not
     /// change: each change gives a new instance, so operators can share one.
     /// </summary>
-    internal sealed class BE<T>
+    internal sealed class OperatorLabels<T>
     {
         private readonly IIndex rowIndex;
         private readonly IIndex columnIndex;
 
         /// <summary>No labels.</summary>
-        internal static readonly BE<T> cp = new BE<T>(null, null);
+        internal static readonly OperatorLabels<T> None = new OperatorLabels<T>(null, null);
 
-        private BE(IIndex rowIndex, IIndex columnIndex)
+        private OperatorLabels(IIndex rowIndex, IIndex columnIndex)
         {
             this.rowIndex = rowIndex;
             this.columnIndex = columnIndex;
         }
 
         /// <summary>The row labels, or <c>null</c>.</summary>
-        internal IIndex get_V()
+        internal IIndex get_RowIndex()
         {
             return rowIndex;
         }
 
         /// <summary>The column labels, or <c>null</c>.</summary>
-        internal IIndex get_Z()
+        internal IIndex get_ColumnIndex()
         {
             return columnIndex;
         }
 
         /// <summary>The same labels with other row labels.</summary>
-        internal BE<T> EB(IIndex rowIndex)
+        internal OperatorLabels<T> WithRowIndex(IIndex rowIndex)
         {
-            return new BE<T>(rowIndex, columnIndex);
+            return new OperatorLabels<T>(rowIndex, columnIndex);
         }
 
         /// <summary>The same labels with other column labels.</summary>
-        internal BE<T> FB(IIndex columnIndex)
+        internal OperatorLabels<T> WithColumnIndex(IIndex columnIndex)
         {
-            return new BE<T>(rowIndex, columnIndex);
+            return new OperatorLabels<T>(rowIndex, columnIndex);
         }
 
         /// <summary>Labels with the given row and column labels.</summary>
-        internal BE<T> ReplaceIndices(IIndex rowIndex, IIndex columnIndex)
+        internal OperatorLabels<T> ReplaceIndices(IIndex rowIndex, IIndex columnIndex)
         {
-            return new BE<T>(rowIndex, columnIndex);
+            return new OperatorLabels<T>(rowIndex, columnIndex);
         }
 
         /// <summary>The same as <see cref="ReplaceIndices"/>.</summary>
-        internal BE<T> WithIndexes(IIndex rowIndex, IIndex columnIndex)
+        internal OperatorLabels<T> WithIndexes(IIndex rowIndex, IIndex columnIndex)
         {
             return ReplaceIndices(rowIndex, columnIndex);
         }
