@@ -33,15 +33,15 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
         /// second picks the largest pivot among entries whose unshifted ratio does not exceed that
         /// minimum.
         /// </summary>
-        public override int V(SimplexBasis state, int normalIndex, out OR nonbasicStatus)
+        public override int V(SimplexBasis state, int normalIndex, out SimplexVariableStatus nonbasicStatus)
         {
             int indexOfBasicVariableToLeave = -1;
             int count = state.get_FB();
-            nonbasicStatus = OR.O;
+            nonbasicStatus = SimplexVariableStatus.O;
             // Starts at the entering variable's own bound range, so -1 is returned when no basic
             // variable limits the step before that range is used up.
             double minArgument = amg.brh[normalIndex] - amg.brg[normalIndex];
-            double sign = (((SR)state).FB(normalIndex) == OR.BB ? -1 : +1);
+            double sign = (((BasisVariableStates)state).FB(normalIndex) == SimplexVariableStatus.BB ? -1 : +1);
             double normSquared = amg.brl.Norm();
 
             foreach (var pair in amg.brm.NonzeroComponents)
@@ -112,7 +112,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
         /// </summary>
         public int AB(
         SimplexBasis state,
-        OR variableBound,
+        SimplexVariableStatus variableBound,
         double residual,
         Extreme.Mathematics.LinearAlgebra.DenseVector dualVector,
         Extreme.Mathematics.LinearAlgebra.SparseVector normalVector,
@@ -122,11 +122,11 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
 
             double tolerance = amg.get_Z();
 
-            OR[] varToBounds = ((SR)state).O;
+            SimplexVariableStatus[] varToBounds = ((BasisVariableStates)state).O;
             int leaving = -1;
             // Coefficient if the value that the slack variable must assume to
             // reach its target bound.
-            double sign = (variableBound == OR.BB ? 1 : -1);
+            double sign = (variableBound == SimplexVariableStatus.BB ? 1 : -1);
 
             // After this the residual is non-negative while stepping further still improves the
             // dual objective.
@@ -147,9 +147,9 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
             foreach (var pair in normalVector.NonzeroComponents)
             {
                 int basicIndex = pair.Index;
-                OR varBound = varToBounds[basicIndex];
-                if (varBound == OR.O ||
-                    varBound == OR.Z)
+                SimplexVariableStatus varBound = varToBounds[basicIndex];
+                if (varBound == SimplexVariableStatus.O ||
+                    varBound == SimplexVariableStatus.Z)
                     continue;
 
                 double coefficient = sign * pair.Value;
@@ -157,8 +157,8 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
                 // A variable at its lower bound can only be limited by a positive coefficient, and
                 // one at its upper bound only by a negative one; other sign combinations never
                 // block.
-                if (varBound == OR.AB && coefficient <= 0.0 ||
-                    varBound == OR.BB && coefficient >= 0.0)
+                if (varBound == SimplexVariableStatus.AB && coefficient <= 0.0 ||
+                    varBound == SimplexVariableStatus.BB && coefficient >= 0.0)
                     continue;
 
                 double r;
@@ -201,7 +201,7 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
         /// </summary>
         public override int Z(
             SimplexBasis state,
-            OR variableBound,
+            SimplexVariableStatus variableBound,
             double residual,
             Extreme.Mathematics.LinearAlgebra.DenseVector dualVector,
             Extreme.Mathematics.LinearAlgebra.SparseVector normalVector,
@@ -216,14 +216,14 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
         normalVector,
         out ratio);
 
-            OR[] varToBounds = ((SR)state).O;
+            SimplexVariableStatus[] varToBounds = ((BasisVariableStates)state).O;
 
             double besc = amg.get_AB();
             double tau = amg.get_BB();
             double tolerance = amg.get_Z();
 
             int leaving = -1;
-            double sign = (variableBound == OR.BB ? 1 : -1);
+            double sign = (variableBound == SimplexVariableStatus.BB ? 1 : -1);
             double maximumRatio = Double.PositiveInfinity;
             ratio = Double.MaxValue;
 
@@ -252,8 +252,8 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
                 {
                     int index = indices[j];
                     var varBound = varToBounds[index];
-                    if (varBound == OR.O ||
-                        varBound == OR.Z)
+                    if (varBound == SimplexVariableStatus.O ||
+                        varBound == SimplexVariableStatus.Z)
                         continue;
 
                     double coefficient = sign * values[j];
@@ -267,13 +267,13 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
 
                     if (coefficient > 0.0)
                     {
-                        if (varBound == OR.BB)
+                        if (varBound == SimplexVariableStatus.BB)
                             continue;
                         delta = (dualVectorArray[index] + tolerance) / coefficient;
                     }
                     else
                     {
-                        if (varBound == OR.AB)
+                        if (varBound == SimplexVariableStatus.AB)
                             continue;
                         delta = (dualVectorArray[index] - tolerance) / coefficient;
                     }
@@ -297,20 +297,20 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
                     var varBound = varToBounds[index];
                     switch (varBound)
                     {
-                        case OR.O:
-                        case OR.Z:
+                        case SimplexVariableStatus.O:
+                        case SimplexVariableStatus.Z:
                             continue;
-                        case OR.V:
+                        case SimplexVariableStatus.V:
                             // Impossible by construction.
                             if (Math.Abs(dualVectorArray[index]) > tolerance)
                                 return (-2);
                             break;
-                        case OR.AB:
+                        case SimplexVariableStatus.AB:
                             // Impossible by construction.
                             if (dualVectorArray[index] < -tolerance)
                                 return (-2);
                             break;
-                        case OR.BB:
+                        case SimplexVariableStatus.BB:
                             // Impossible by construction.
                             if (dualVectorArray[index] > tolerance)
                                 return (-2);
@@ -326,13 +326,13 @@ static Extreme.Statistics.Random.ExtendedRandom sharedRandom =
 
                     if (coefficient > 0.0)
                     {
-                        if (varBound == OR.BB)
+                        if (varBound == SimplexVariableStatus.BB)
                             continue;
                         delta = (dualVectorArray[index] + tolerance) / coefficient;
                     }
                     else
                     {
-                        if (varBound == OR.AB)
+                        if (varBound == SimplexVariableStatus.AB)
                             continue;
                         delta = (dualVectorArray[index] - tolerance) / coefficient;
                     }

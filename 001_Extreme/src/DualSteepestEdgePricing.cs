@@ -22,7 +22,7 @@ namespace Extreme {
         /// <summary>
         /// Unlike the base class, the returned value is the signed residual and is never negated.
         /// </summary>
-        public override int Z(Vector A, DenseVector w, DenseVector b, bool devex, out double value, out OR newState) {
+        public override int Z(Vector A, DenseVector w, DenseVector b, bool devex, out double value, out SimplexVariableStatus newState) {
             var solution = new GS() { index = -1 };
             int n = A.Length;
 
@@ -55,7 +55,7 @@ namespace Extreme {
                     solution.weightedInf = val;
                     solution.inf = wj;
                     solution.index = j;
-                    solution.state = wj > 0 ? OR.BB : OR.AB;
+                    solution.state = wj > 0 ? SimplexVariableStatus.BB : SimplexVariableStatus.AB;
                 }
                 index++;
             }
@@ -81,7 +81,7 @@ namespace Extreme {
                             solution.weightedInf = inf;
                             solution.inf = residual;
                             solution.index = j;
-                            solution.state = OR.BB; // at higher bound
+                            solution.state = SimplexVariableStatus.BB; // at higher bound
                             continue;
                         }
                     }
@@ -99,7 +99,7 @@ namespace Extreme {
                             solution.weightedInf = inf;
                             solution.inf = residual;
                             solution.index = j;
-                            solution.state = OR.AB; // at lower bound
+                            solution.state = SimplexVariableStatus.AB; // at lower bound
                         }
                     }
                 }

@@ -10,14 +10,14 @@ namespace Extreme {
         /// Bound-flip ratio test: returns the row whose step limit is tighter than the variable's
         /// own range, or -1 if flipping to the other bound is the binding move.
         /// </summary>
-        public override int V(SimplexBasis basis, int i, out OR newState) {
+        public override int V(SimplexBasis basis, int i, out SimplexVariableStatus newState) {
             int rowWithMinimumUpperBound = -1;
             var rowCount = basis.get_FB();
 
             // Compute the quotient test
-            newState = OR.O;
+            newState = SimplexVariableStatus.O;
             var upperMinusLower = amg.brh[i] - amg.brg[i];
-            var boundMultiplier = (((SR)basis).FB(i) == OR.BB) ? -1 : 1;
+            var boundMultiplier = (((BasisVariableStates)basis).FB(i) == SimplexVariableStatus.BB) ? -1 : 1;
             var minimumUpperBound = upperMinusLower;
             for (var k = 0; k < rowCount; k++) {
                 var denominator = amg.brm.GetValue(k) * boundMultiplier;
@@ -39,25 +39,25 @@ namespace Extreme {
         /// Dual ratio test over the nonzeros of the pivot row. Columns at a bound whose slope has
         /// the wrong sign, or is below 1e-7, cannot limit the step.
         /// </summary>
-        public override int Z(SimplexBasis basis, OR orientation, double tolerance, DenseVector B, SparseVector A, out double minUpper) {
-            OR[] states = ((SR)basis).O;
+        public override int Z(SimplexBasis basis, SimplexVariableStatus orientation, double tolerance, DenseVector B, SparseVector A, out double minUpper) {
+            SimplexVariableStatus[] states = ((BasisVariableStates)basis).O;
             int rowWithMinimumIneligibility = -1;
-            double sigma = orientation == OR.BB ? 1 : -1;
+            double sigma = orientation == SimplexVariableStatus.BB ? 1 : -1;
             minUpper = double.MaxValue;
             var absoluteValueOfMostLimitedAp = 0.0;
 
             foreach (IndexValuePair item in A.NonzeroComponents) {
                 int j = item.Index;
-                OR at = states[j];
+                SimplexVariableStatus at = states[j];
                 double slope = sigma * item.Value;
                 switch (at) {
-                    case OR.Z:
+                    case SimplexVariableStatus.Z:
                         continue;
-                    case OR.AB:
+                    case SimplexVariableStatus.AB:
                         if (slope <= 1e-7)
                             continue;
                         break;
-                    case OR.BB:
+                    case SimplexVariableStatus.BB:
                         if (slope >= -1e-7)
                             continue;
                         break;

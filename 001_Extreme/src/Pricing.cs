@@ -31,7 +31,7 @@ namespace Extreme {
         public virtual int V(SimplexBasis basis, DenseVector u, bool devex, out double value) {
             int index = -1;
             value = double.MaxValue;
-            OR[] states = ((SR)basis).O;
+            SimplexVariableStatus[] states = ((BasisVariableStates)basis).O;
             int n = states.Length;
             // The marks array is sized from the first basis seen and is never resized afterwards,
             // so later calls assume the same column count.
@@ -56,7 +56,7 @@ namespace Extreme {
                     {
                         // At the lower bound, only a reduced cost below -tolerance can improve.
                         // The most negative one wins.
-                        case OR.AB:
+                        case SimplexVariableStatus.AB:
 
                             double v = cb.GetValue(j);
 
@@ -74,7 +74,7 @@ namespace Extreme {
                         // At the upper bound the sign is reversed, so a reduced cost above
                         // +tolerance qualifies. It is stored negated so the same "smaller is
                         // better" comparison applies.
-                        case OR.BB:
+                        case SimplexVariableStatus.BB:
 
                             v = cb.GetValue(j);
 
@@ -117,13 +117,13 @@ namespace Extreme {
         /// Primal leaving-row choice: picks the row with the largest bound violation. When the
         /// violation is of a lower bound, the returned value is negated.
         /// </summary>
-        public virtual int Z(Vector A, DenseVector w, DenseVector b, bool devex, out double value, out OR newState) {
-            var solution = new GS() { index = -1, state = OR.O };
+        public virtual int Z(Vector A, DenseVector w, DenseVector b, bool devex, out double value, out SimplexVariableStatus newState) {
+            var solution = new GS() { index = -1, state = SimplexVariableStatus.O };
             int n = A.Length;
             AB(A, w.StorageArray, b.StorageArray, devex, 0, n, solution);
             newState = solution.state;
             value = solution.inf;
-            if (newState == OR.AB)
+            if (newState == SimplexVariableStatus.AB)
                 value = -value;
             return solution.index;
         }
@@ -155,7 +155,7 @@ namespace Extreme {
                             continue;
                         solution.inf = h;
                         solution.index = j;
-                        solution.state = OR.BB;
+                        solution.state = SimplexVariableStatus.BB;
                         continue;
                     }
                 }
@@ -174,7 +174,7 @@ namespace Extreme {
                             continue;
                         solution.inf = -h;
                         solution.index = j;
-                        solution.state = OR.AB;
+                        solution.state = SimplexVariableStatus.AB;
                     }
                 }
             }
@@ -185,7 +185,7 @@ namespace Extreme {
             public double weightedInf;
             public double inf;
             public int index;
-            public OR state;
+            public SimplexVariableStatus state;
         }
 
         #endregion

@@ -25,13 +25,13 @@ namespace Extreme
         /// the program's brm): the position of the leaving basic variable, or -1 when the column
         /// reaches its other bound first.
         /// </summary>
-        public abstract int V(SimplexBasis basis, int i, out OR newState);
+        public abstract int V(SimplexBasis basis, int i, out SimplexVariableStatus newState);
 
         /// <summary>
         /// Dual ratio test for a row leaving towards bound <paramref name="orientation"/>: the
         /// entering column, -1 when none limits the dual step (the program is infeasible), -2 on
         /// reduced costs of the wrong sign; <paramref name="ratio"/> is the dual step.
         /// </summary>
-        public abstract int Z(SimplexBasis basis, OR orientation, double residual, DenseVector reducedCosts, SparseVector pivotRow, out double ratio);
+        public abstract int Z(SimplexBasis basis, SimplexVariableStatus orientation, double residual, DenseVector reducedCosts, SparseVector pivotRow, out double ratio);
     }
 }

@@ -25,7 +25,7 @@ namespace Extreme
         int n, m;
         double[] cost, originalLower, originalUpper;
         DenseVector reducedCosts;
-        OR[] states;
+        SimplexVariableStatus[] states;
         SimplexBasis basis;
         Pricing pricing;
         RatioTest ratioTest;
@@ -126,9 +126,9 @@ namespace Extreme
         {
             switch (states[j])
             {
-                case OR.BB:
+                case SimplexVariableStatus.BB:
                     return brh[j];
-                case OR.V:
+                case SimplexVariableStatus.V:
                     return 0.0;
                 default:
                     return brg[j];
@@ -160,20 +160,20 @@ namespace Extreme
             skipDualCheck = false;
             costsShifted = false;
 
-            states = new OR[size];
+            states = new SimplexVariableStatus[size];
             for (int j = 0; j < n; j++)
             {
                 if (brg[j] == brh[j])
-                    states[j] = OR.Z;
+                    states[j] = SimplexVariableStatus.Z;
                 else if (!double.IsNegativeInfinity(brg[j]))
-                    states[j] = OR.AB;
+                    states[j] = SimplexVariableStatus.AB;
                 else if (!double.IsPositiveInfinity(brh[j]))
-                    states[j] = OR.BB;
+                    states[j] = SimplexVariableStatus.BB;
                 else
                 {
                     brg[j] = -ArtificialBound;
                     brh[j] = ArtificialBound;
-                    states[j] = OR.AB;
+                    states[j] = SimplexVariableStatus.AB;
                 }
             }
             basis = new SparseLUBasis(this);
@@ -192,8 +192,8 @@ namespace Extreme
             {
                 // A variable held at an artificial bound means the objective can go on improving.
                 for (int j = 0; j < size; j++)
-                    if (states[j] != OR.O && NonbasicValue(j) != originalLower[j] && NonbasicValue(j) != originalUpper[j]
-                        && !(states[j] == OR.V && double.IsInfinity(originalLower[j]) && double.IsInfinity(originalUpper[j])))
+                    if (states[j] != SimplexVariableStatus.O && NonbasicValue(j) != originalLower[j] && NonbasicValue(j) != originalUpper[j]
+                        && !(states[j] == SimplexVariableStatus.V && double.IsInfinity(originalLower[j]) && double.IsInfinity(originalUpper[j])))
                         status = OptimizationModelStatus.Unbounded;
             }
 
@@ -209,7 +209,7 @@ namespace Extreme
                 }
                 DenseVector x = Vector.Create(size);
                 for (int j = 0; j < size; j++)
-                    if (states[j] != OR.O)
+                    if (states[j] != SimplexVariableStatus.O)
                         x[j] = NonbasicValue(j);
                 for (int k = 0; k < m; k++)
                     x[basis.FB(k)] = brl[k];
@@ -247,10 +247,10 @@ namespace Extreme
                 basis.AB();
                 for (int j = 0; j < states.Length; j++)
                 {
-                    if (states[j] != OR.AB)
+                    if (states[j] != SimplexVariableStatus.AB)
                         continue;
                     if (brg[j] == brh[j])
-                        states[j] = OR.Z;
+                        states[j] = SimplexVariableStatus.Z;
                     else if (double.IsNegativeInfinity(brg[j]))
                     {
                         if (double.IsPositiveInfinity(brh[j]))
@@ -259,7 +259,7 @@ namespace Extreme
                             brh[j] = ArtificialBound;
                         }
                         else
-                            states[j] = OR.BB;
+                            states[j] = SimplexVariableStatus.BB;
                     }
                 }
                 basis.Refactor();
@@ -268,17 +268,17 @@ namespace Extreme
             for (int j = 0; j < states.Length; j++)
             {
                 double d = reducedCosts[j];
-                if (states[j] == OR.AB && d < -DualTolerance)
+                if (states[j] == SimplexVariableStatus.AB && d < -DualTolerance)
                 {
                     if (double.IsPositiveInfinity(brh[j]))
                         brh[j] = brg[j] + ArtificialBound;
-                    states[j] = OR.BB;
+                    states[j] = SimplexVariableStatus.BB;
                 }
-                else if (states[j] == OR.BB && d > DualTolerance)
+                else if (states[j] == SimplexVariableStatus.BB && d > DualTolerance)
                 {
                     if (double.IsNegativeInfinity(brg[j]))
                         brg[j] = brh[j] - ArtificialBound;
-                    states[j] = OR.AB;
+                    states[j] = SimplexVariableStatus.AB;
                 }
             }
             ComputeBasicValues();
@@ -290,7 +290,7 @@ namespace Extreme
             DenseVector rhs = Vector.Create(m);
             for (int j = 0; j < states.Length; j++)
             {
-                if (states[j] == OR.O)
+                if (states[j] == SimplexVariableStatus.O)
                     continue;
                 double value = NonbasicValue(j);
                 if (value == 0.0)
@@ -317,7 +317,7 @@ namespace Extreme
             if (m > 0)
                 basis.CB(y, y);
             for (int j = 0; j < states.Length; j++)
-                reducedCosts[j] = states[j] == OR.O ? 0.0 : cost[j] - brd[j].DotProduct(y);
+                reducedCosts[j] = states[j] == SimplexVariableStatus.O ? 0.0 : cost[j] - brd[j].DotProduct(y);
         }
 
         // The row of the leaving position: e_r' B^-1 a_j for the nonbasic columns.
@@ -329,7 +329,7 @@ namespace Extreme
             SparseVector row = new SparseVector(states.Length);
             for (int j = 0; j < states.Length; j++)
             {
-                if (states[j] == OR.O || states[j] == OR.Z)
+                if (states[j] == SimplexVariableStatus.O || states[j] == SimplexVariableStatus.Z)
                     continue;
                 double value = brd[j].DotProduct(rho);
                 if (Math.Abs(value) > 1e-12)
@@ -348,13 +348,13 @@ namespace Extreme
 
         // Column q becomes basic at position r with value enteringValue; the basic values move by
         // -step times the transformed column; the leaving variable takes state leavingState.
-        void Pivot(int r, int q, DenseVector column, double step, double enteringValue, OR leavingState)
+        void Pivot(int r, int q, DenseVector column, double step, double enteringValue, SimplexVariableStatus leavingState)
         {
             int p = basis.FB(r);
             for (int k = 0; k < m; k++)
                 brl[k] -= step * column[k];
-            states[p] = brg[p] == brh[p] ? OR.Z : leavingState;
-            states[q] = OR.O;
+            states[p] = brg[p] == brh[p] ? SimplexVariableStatus.Z : leavingState;
+            states[q] = SimplexVariableStatus.O;
             basis.SetBasic(r, q);
             brl[r] = enteringValue;
             brs[r] = brh[q];
@@ -377,9 +377,9 @@ namespace Extreme
                 if (m == 0)
                     return OptimizationModelStatus.Optimal;
                 double residual;
-                OR leavingState;
+                SimplexVariableStatus leavingState;
                 int r = pricing.Z(brl, brs, brt, false, out residual, out leavingState);
-                if (r < 0 || Math.Abs(residual) <= PrimalTolerance * (1 + Math.Abs(leavingState == OR.BB ? brs[r] : brt[r])))
+                if (r < 0 || Math.Abs(residual) <= PrimalTolerance * (1 + Math.Abs(leavingState == SimplexVariableStatus.BB ? brs[r] : brt[r])))
                     return OptimizationModelStatus.Optimal;
 
                 SparseVector row = PivotRow(r);
@@ -402,7 +402,7 @@ namespace Extreme
                     continue;
                 }
                 int p = basis.FB(r);
-                double target = leavingState == OR.BB ? brs[r] : brt[r];
+                double target = leavingState == SimplexVariableStatus.BB ? brs[r] : brt[r];
                 double step = (brl[r] - target) / pivot;
                 foreach (IndexValuePair entry in row.NonzeroComponents)
                     reducedCosts[entry.Index] -= ratio * entry.Value;
@@ -428,9 +428,9 @@ namespace Extreme
                 if (q < 0)
                     return OptimizationModelStatus.Optimal;
                 DenseVector column = TransformedColumn(q);
-                OR newState;
+                SimplexVariableStatus newState;
                 int r = ratioTest.V(basis, q, out newState);
-                double sign = states[q] == OR.BB ? -1 : 1;
+                double sign = states[q] == SimplexVariableStatus.BB ? -1 : 1;
                 if (r < 0)
                 {
                     double range = brh[q] - brg[q];
@@ -438,7 +438,7 @@ namespace Extreme
                         return OptimizationModelStatus.Unbounded;
                     for (int k = 0; k < m; k++)
                         brl[k] -= sign * range * column[k];
-                    states[q] = states[q] == OR.BB ? OR.AB : OR.BB;
+                    states[q] = states[q] == SimplexVariableStatus.BB ? SimplexVariableStatus.AB : SimplexVariableStatus.BB;
                     continue;
                 }
                 double delta = column[r] * sign;
@@ -453,7 +453,7 @@ namespace Extreme
                     reducedCosts[entry.Index] -= ratio * entry.Value;
                 reducedCosts[q] = 0.0;
                 reducedCosts[p] = -ratio;
-                Pivot(r, q, column, sign * t, enteringValue, delta > 0 ? OR.AB : OR.BB);
+                Pivot(r, q, column, sign * t, enteringValue, delta > 0 ? SimplexVariableStatus.AB : SimplexVariableStatus.BB);
             }
             return OptimizationModelStatus.Unknown;
         }

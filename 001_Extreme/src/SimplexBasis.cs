@@ -10,7 +10,7 @@ namespace Extreme
     /// transpose (BTRAN, CB), updated column by column (EB) and refactorized when the updates
     /// reach their limit.
     /// </summary>
-    internal abstract class SimplexBasis : SR
+    internal abstract class SimplexBasis : BasisVariableStates
     {
         /// <summary>The simplex method that owns the basis.</summary>
         protected RevisedSimplex ama;
@@ -33,7 +33,7 @@ namespace Extreme
         public virtual void O(SimplexBasis oldBasis)
         {
             head = (int[])oldBasis.head.Clone();
-            ((SR)this).O = (OR[])((SR)oldBasis).O.Clone();
+            ((BasisVariableStates)this).O = (SimplexVariableStatus[])((BasisVariableStates)oldBasis).O.Clone();
             weights = oldBasis.weights.ToDenseVector();
             stale = true;
         }
@@ -86,14 +86,14 @@ namespace Extreme
         /// </summary>
         public virtual void AB()
         {
-            OR[] states = ((SR)this).O;
+            SimplexVariableStatus[] states = ((BasisVariableStates)this).O;
             int n = states.Length - head.Length;
             for (int k = 0; k < head.Length; k++)
             {
                 if (head[k] < n)
-                    states[head[k]] = OR.AB;
+                    states[head[k]] = SimplexVariableStatus.AB;
                 head[k] = n + k;
-                states[n + k] = OR.O;
+                states[n + k] = SimplexVariableStatus.O;
                 weights[k] = 1.0;
             }
             stale = true;
@@ -172,14 +172,14 @@ namespace Extreme
         /// <summary>
         /// The slack basis: every slack basic, every structural variable nonbasic.
         /// </summary>
-        internal void SetSlackBasis(OR[] states)
+        internal void SetSlackBasis(SimplexVariableStatus[] states)
         {
-            ((SR)this).O = states;
+            ((BasisVariableStates)this).O = states;
             int n = states.Length - head.Length;
             for (int k = 0; k < head.Length; k++)
             {
                 head[k] = n + k;
-                states[n + k] = OR.O;
+                states[n + k] = SimplexVariableStatus.O;
                 weights[k] = 1.0;
             }
             stale = true;

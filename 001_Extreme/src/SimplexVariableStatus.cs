@@ -4,7 +4,7 @@ namespace Extreme
     /// Where a variable of the simplex method stands: in the basis, fixed, free (nonbasic at zero),
     /// or nonbasic at its lower or upper bound.
     /// </summary>
-    internal enum OR
+    internal enum SimplexVariableStatus
     {
         O,
         Z,

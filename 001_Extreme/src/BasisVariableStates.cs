@@ -4,14 +4,14 @@ namespace Extreme
     /// The states of the variables of a simplex basis, one per column (the structural columns
     /// followed by the slacks).
     /// </summary>
-    internal abstract class SR
+    internal abstract class BasisVariableStates
     {
-        internal OR[] O;
+        internal SimplexVariableStatus[] O;
 
         /// <summary>
         /// The state of variable <paramref name="variable"/>.
         /// </summary>
-        public OR FB(int variable)
+        public SimplexVariableStatus FB(int variable)
         {
             return O[variable];
         }
