@@ -125,12 +125,12 @@ namespace Extreme
 			return new OptimizationSolutionReport();
 		}
 
-		internal KS Reduce()
+		internal LinearProgramSolutionReport Reduce()
 		{
 			RevisedSimplex solver = new RevisedSimplex();
 			solver.set_O(qpInternal.O());
 			OptimizationModelStatus modelStatus = solver.dtd();
-			return (KS)solver.SolutionReport;
+			return (LinearProgramSolutionReport)solver.SolutionReport;
 		}
 
 		public void Init()
@@ -225,7 +225,7 @@ namespace Extreme
 			// created.
 			if (onlyEqualities)
 			{
-				KS result = Reduce();
+				LinearProgramSolutionReport result = Reduce();
 				if (result.ModelStatus != OptimizationModelStatus.Optimal
 					&& result.ModelStatus != OptimizationModelStatus.Feasible)
 				{

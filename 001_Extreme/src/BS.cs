@@ -2,7 +2,7 @@ namespace Extreme
 {
     internal abstract class BS
     {
-        internal WR anq;
+        internal LinearProgramModel anq;
 
         /// <summary>
         /// Derived classes supply O and V.
@@ -10,18 +10,18 @@ namespace Extreme
         public abstract BS O();
         public abstract void V();
 
-        protected BS(WR model)
+        protected BS(LinearProgramModel model)
         {
             anq = model;
         }
-        public WR get_Z()
+        public LinearProgramModel get_Z()
         {
             return anq;
         }
         /// <summary>
         /// Replaces the model and then runs V on it.
         /// </summary>
-        internal void V(WR model)
+        internal void V(LinearProgramModel model)
         {
             anq = model;
             this.V();

@@ -5,6 +5,6 @@ namespace Extreme
     /// </summary>
     internal static class EmptyLinearProgram
     {
-        internal static readonly WR Instance = new WR(0, 0, new double[0], new double[0], new double[0]);
+        internal static readonly LinearProgramModel Instance = new LinearProgramModel(0, 0, new double[0], new double[0], new double[0]);
     }
 }

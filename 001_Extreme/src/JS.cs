@@ -9,7 +9,7 @@ namespace Extreme {
         Vector rowScale;
         Vector columnScale;
 
-        public JS(WR preprocessedLinearProgram) : base(preprocessedLinearProgram) { }
+        public JS(LinearProgramModel preprocessedLinearProgram) : base(preprocessedLinearProgram) { }
 
         /// <summary>
         /// Rounds x to a power of two by keeping only its sign and exponent. If the top mantissa

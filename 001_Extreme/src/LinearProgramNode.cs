@@ -14,15 +14,15 @@ namespace Extreme
         int branchIndex, fractionalCount;
 
         FactorizationPool optimizerPool;
-        internal WR ano;
+        internal LinearProgramModel ano;
 
-        KS solution;
+        LinearProgramSolutionReport solution;
 
         #endregion
 
         #region Constructors
 
-        public LinearProgramNode(FactorizationPool pool, WR model)
+        public LinearProgramNode(FactorizationPool pool, LinearProgramModel model)
             : base(0, double.NegativeInfinity)
         {
             optimizerPool = pool;
@@ -78,7 +78,7 @@ namespace Extreme
             return maxFraction;
         }
 
-        public KS get_DB()
+        public LinearProgramSolutionReport get_DB()
         {
             return solution;
         }
@@ -110,7 +110,7 @@ namespace Extreme
             try
             {
                 OptimizationModelStatus modelStatus = optimizer.dtd();
-                solution = (KS)optimizer.SolutionReport;
+                solution = (LinearProgramSolutionReport)optimizer.SolutionReport;
             }
             catch (ArithmeticException)
             {

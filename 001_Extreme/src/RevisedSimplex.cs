@@ -21,7 +21,7 @@ namespace Extreme
         const double DualTolerance = 1e-9;
         const double PivotTolerance = 1e-9;
 
-        WR model;
+        LinearProgramModel model;
         int n, m;
         double[] cost, originalLower, originalUpper;
         DenseVector reducedCosts;
@@ -73,12 +73,12 @@ namespace Extreme
         }
 
         /// <summary>The program being solved.</summary>
-        public WR get_Model()
+        public LinearProgramModel get_Model()
         {
             return model;
         }
 
-        public void set_O(WR value)
+        public void set_O(LinearProgramModel value)
         {
             model = value;
             bql = false;
@@ -197,7 +197,7 @@ namespace Extreme
                         status = OptimizationModelStatus.Unbounded;
             }
 
-            report = new KS();
+            report = new LinearProgramSolutionReport();
             report.ModelStatus = status;
             if (status == OptimizationModelStatus.Optimal)
             {
@@ -225,7 +225,7 @@ namespace Extreme
                 model.amx = x;
                 model.AB = y;
                 report.Result = x;
-                ((KS)report).O = x;
+                ((LinearProgramSolutionReport)report).O = x;
                 report.OptimalValue = value;
             }
             else

@@ -6,7 +6,7 @@ namespace Extreme
     /// The data of a linear program as the solvers use it (see <see cref="WR"/>), created from
     /// its sizes and arrays or from a <see cref="LinearProgram"/>.
     /// </summary>
-    internal class LinearProgramData : WR
+    internal class LinearProgramData : LinearProgramModel
     {
         /// <summary>
         /// The arrays hold the columns first, then one slack per constraint.

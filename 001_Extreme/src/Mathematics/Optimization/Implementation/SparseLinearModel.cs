@@ -9,7 +9,7 @@ namespace Extreme
     /// slack s = -a_i'x whose bounds follow the column bounds in the bound arrays, so the row
     /// range [L, U] is stored as the slack range [-U, -L].
     /// </summary>
-    internal class SparseLinearModel : WR
+    internal class SparseLinearModel : LinearProgramModel
     {
         internal SparseLinearModel(SparseCompressedColumnMatrix constraintMatrix, double[] objective, double[] lowerBounds, double[] upperBounds)
             : base(constraintMatrix.RowCount, constraintMatrix.ColumnCount, objective, lowerBounds, upperBounds)

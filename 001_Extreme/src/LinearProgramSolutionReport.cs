@@ -1,7 +1,7 @@
 namespace Extreme {
     using Extreme.Mathematics;
 
-    class KS : Extreme.Mathematics.Optimization.OptimizationSolutionReport {
+    class LinearProgramSolutionReport : Extreme.Mathematics.Optimization.OptimizationSolutionReport {
         Vector point;
 
         /// <summary>

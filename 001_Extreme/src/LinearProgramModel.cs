@@ -12,7 +12,7 @@ namespace Extreme
     /// A class for a linear programm. For performance purposes all public parameters are
     /// to be seen readonly, just to avoid unecessary clone calls..
     /// </summary>
-    internal class WR
+    internal class LinearProgramModel
     {
         /// <summary>
         /// A small epperturbation to test wheter floating point numbers are close enough..
@@ -57,7 +57,7 @@ namespace Extreme
 
         #region Construction
 
-        internal WR(int rowCount, int columnCount, double[] objectiveFunctionArray, double[] upperBoundArray, double[] lowerBoundArray)
+        internal LinearProgramModel(int rowCount, int columnCount, double[] objectiveFunctionArray, double[] upperBoundArray, double[] lowerBoundArray)
         {
             amq = 1;
             this.rowCount = rowCount;
@@ -75,7 +75,7 @@ namespace Extreme
             this.AB = Extreme.Mathematics.Vector.Create(rowCount);
         }
 
-        internal WR(LP linearProgram)
+        internal LinearProgramModel(LP linearProgram)
         {
             amq = 1;
             amm = linearProgram.alp;
@@ -175,7 +175,7 @@ namespace Extreme
         /// are a positive and a negative copy of each structural column, each paired with its own
         /// identity row, and all of them cost 1.
         /// </summary>
-        public WR V(Extreme.Mathematics.Vector newLowerBounds,
+        public LinearProgramModel V(Extreme.Mathematics.Vector newLowerBounds,
             System.Collections.Generic.IEnumerable<int> basicIndices)
         {
             int[] columnReplacements = new int[rowCount];
@@ -256,7 +256,7 @@ namespace Extreme
                 newLowerBoundArray[2 * columnCount + newRowCount + j] = -amp[j] + newLowerBounds[j];
                 newRightHandSideArray[2 * columnCount + newRowCount + j] = -amo[j] + newLowerBounds[j];                
             }
-            WR lp = new WR(cm.RowCount, cm.ColumnCount,
+            LinearProgramModel lp = new LinearProgramModel(cm.RowCount, cm.ColumnCount,
                newObjectArray, newLowerBoundArray, newRightHandSideArray);
             lp.amt = cm;
 
@@ -266,7 +266,7 @@ namespace Extreme
         /// <summary>
         /// Creates a program with an additional column for each finite constraint bound.
         /// </summary>
-        public virtual WR O()
+        public virtual LinearProgramModel O()
         {
             var di = new System.Collections.Generic.List<int>();
             var dj = new System.Collections.Generic.List<int>();
@@ -303,7 +303,7 @@ namespace Extreme
                 objective[i] = 1;
             // The extra columns are the only ones with cost 1, so minimizing this program drives
             // them to zero.
-            var cmp = new WR(rowCount, columnCount + di.Count + dj.Count,
+            var cmp = new LinearProgramModel(rowCount, columnCount + di.Count + dj.Count,
                objective, lowerBounds, upperBounds);
 
             SparseCompressedColumnMatrix matrix2;
@@ -345,9 +345,9 @@ namespace Extreme
         /// <param name="isAbove">Whether the slave's domain shall be requrired to exceed the current real-valued
         /// solution for the variable with the given <paramref name="id"/> or whether it's
         /// domain shall be constrainted to a smaller value..</param>
-        internal WR V(int id, bool isAbove)
+        internal LinearProgramModel V(int id, bool isAbove)
         {
-            WR ft;
+            LinearProgramModel ft;
             double value;
             // The whole clone is made under the lock so amx and the bounds are read consistently.
             // The clone is shallow: only the changed bound array and amx are copied, and all other
@@ -361,7 +361,7 @@ namespace Extreme
                     // returned.
                     if (value > amp[id])
                         return null;    // This is not a valid branch..
-                    ft = (WR)this.MemberwiseClone();
+                    ft = (LinearProgramModel)this.MemberwiseClone();
                     ft.amo = (double[])ft.amo.Clone();
                     ft.amo[id] = value;
                 }
@@ -370,7 +370,7 @@ namespace Extreme
                     value = Math.Floor(amx[id]);
                     if (value < amo[id])
                         return null;    // This is not a valid branch..
-                    ft = (WR)this.MemberwiseClone();
+                    ft = (LinearProgramModel)this.MemberwiseClone();
                     ft.amp = (double[])ft.amp.Clone();
                     ft.amp[id] = value;
                 }
