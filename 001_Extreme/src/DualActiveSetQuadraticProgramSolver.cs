@@ -98,7 +98,7 @@ namespace Extreme {
 
 			// Bound constraints have unit normals, so their scale is 1. An upper bound shares the
 			// slot MNNLS+j with its lower bound.
-			QQ.O(N, 1.0, U.From(MNNLS + 1));
+			ArrayKernels.O(N, 1.0, U.From(MNNLS + 1));
 			for (int j = 1; j <= N; j++) {
 				// A variable that is free on both sides gets a negative flag, so QP_SELECT never
 				// picks its bounds.
@@ -252,9 +252,9 @@ namespace Extreme {
 			LinearAlgebraOperations<double, DoubleComplex> la = CoreImplementations.LinearAlgebra;
 			if (reset_dir) {
 				// Start again from the origin.
-				QQ.O(N, 0.0, X.From(1));
+				ArrayKernels.O(N, 0.0, X.From(1));
 				la.Copy(N, GRAD.From(1), WS1.From(1));
-				QQ.O(NACTIV, 0.0, S.From(1));
+				ArrayKernels.O(NACTIV, 0.0, S.From(1));
 				for (int i = 1; i <= NACTIV; i++) {
 					int j = IACT[i];
 					if (j <= MNNLS)
@@ -450,7 +450,7 @@ namespace Extreme {
 					// Compute the normal of the new constraint in the transformed space.
 					RCOL = RMAT.Column(NACTIV + 1);
 					if (constraint > MNNLS) {
-						QQ.O(N, 0.0, WS1.From(1));
+						ArrayKernels.O(N, 0.0, WS1.From(1));
 						int boundIndex = constraint - MNNLS;
 						if (boundIndex > N) {
 							boundIndex = constraint - MC;

@@ -170,7 +170,7 @@ namespace Extreme
                         // Infinity norm: work accumulates row sums of magnitudes, so work must
                         // hold at least n elements. It is cleared first, or seeded with one for a
                         // unit diagonal.
-                        QQ.O<A>(n, Operations<A>.One, work);
+                        ArrayKernels.O<A>(n, Operations<A>.One, work);
                         for (j = 0; j <= n - 1; j++)
                         {
                             col = ab.Column(j);
@@ -186,7 +186,7 @@ namespace Extreme
                     }
                     else
                     {
-                        QQ.O<A>(n, Operations<A>.Zero, work);
+                        ArrayKernels.O<A>(n, Operations<A>.Zero, work);
                         for (j = 0; j <= n - 1; j++)
                         {
                             col = ab.Column(j);
@@ -200,7 +200,7 @@ namespace Extreme
                 }
                 else if (diag == MatrixDiagonal.UnitDiagonal)
                 {
-                    QQ.O<A>(n, Operations<A>.One, work);
+                    ArrayKernels.O<A>(n, Operations<A>.One, work);
                     for (j = 0; j <= n - 1; j++)
                     {
                         col = ab.Column(j);
@@ -214,7 +214,7 @@ namespace Extreme
                 }
                 else
                 {
-                    QQ.O<A>(n, Operations<A>.Zero, work);
+                    ArrayKernels.O<A>(n, Operations<A>.Zero, work);
                     for (j = 0; j <= n - 1; j++)
                     {
                         col = ab.Column(j);

@@ -253,7 +253,7 @@ namespace Extreme {
                                 // An exactly zero diagonal makes the matrix singular; x is
                                 // replaced by a null vector with a 1 in place j and scale is set
                                 // to 0, so that A x = 0.
-                                QQ.O<A>(n, Operations<A>.Zero, x);
+                                ArrayKernels.O<A>(n, Operations<A>.Zero, x);
                                 x[j] = Operations<A>.One;
                                 xj = Operations<A>.One;
                                 scale = Operations<A>.Zero;
@@ -375,7 +375,7 @@ namespace Extreme {
                                     } else {
                                         // A zero diagonal again gives the null-vector solution,
                                         // with scale 0.
-                                        QQ.O<A>(n, Operations<A>.Zero, x);
+                                        ArrayKernels.O<A>(n, Operations<A>.Zero, x);
                                         x[j] = Operations<A>.One;
                                         scale = Operations<A>.Zero;
                                         xMax = Operations<A>.Zero;

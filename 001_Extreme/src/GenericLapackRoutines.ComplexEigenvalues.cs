@@ -466,18 +466,18 @@ namespace Extreme
                 column = a.Column(j);
                 // Rows above j of the shifted column are cleared so that the column matches the
                 // identity outside the reduced block.
-                QQ.O<Complex<A>>(j, Complex<A>.Zero, column);
+                ArrayKernels.O<Complex<A>>(j, Complex<A>.Zero, column);
                 // The reflector stored below the subdiagonal of column j-1 becomes the part below
                 // the diagonal of column j.
-                QQ.O<Complex<A>>(ihi - j - 1, a.ColumnFrom(j + 1, j - 1), column.From(j + 1));
-                QQ.O<Complex<A>>(n - ihi, Complex<A>.Zero, column.From(ihi));
+                ArrayKernels.O<Complex<A>>(ihi - j - 1, a.ColumnFrom(j + 1, j - 1), column.From(j + 1));
+                ArrayKernels.O<Complex<A>>(n - ihi, Complex<A>.Zero, column.From(ihi));
             }
 
             // The leading ilo columns become unit columns, because Q acts as the identity there.
             for (j = 0; j <= ilo - 1; j++)
             {
                 column = a.Column(j);
-                QQ.O<Complex<A>>(n, Complex<A>.Zero, column);
+                ArrayKernels.O<Complex<A>>(n, Complex<A>.Zero, column);
                 a[j, j] = Complex<A>.One;
             }
 
@@ -485,7 +485,7 @@ namespace Extreme
             for (j = ihi; j <= n - 1; j++)
             {
                 column = a.Column(j);
-                QQ.O<Complex<A>>(n, Complex<A>.Zero, column);
+                ArrayKernels.O<Complex<A>>(n, Complex<A>.Zero, column);
                 a[j, j] = Complex<A>.One;
             }
 
@@ -629,7 +629,7 @@ namespace Extreme
                 {
                     // The trailing columns are built by the unblocked call below from row kk down,
                     // so their upper kk rows must be zero first.
-                    QQ.O<Complex<A>>(kk, Complex<A>.Zero, a.Column(j));
+                    ArrayKernels.O<Complex<A>>(kk, Complex<A>.Zero, a.Column(j));
                 }
             }
             else
@@ -672,7 +672,7 @@ namespace Extreme
                     {
                         // The first i rows of the block's columns belong to Q's identity part
                         // above the diagonal block and must be zero.
-                        QQ.O<Complex<A>>(i, Complex<A>.Zero, a.Column(j));
+                        ArrayKernels.O<Complex<A>>(i, Complex<A>.Zero, a.Column(j));
                     }
                 }
             }
@@ -873,7 +873,7 @@ namespace Extreme
                         remax = div(one, cabs1(vr[ii, ivec]));
                         operations.MultiplyInPlace(ki + 1, remax, vr.Column(ivec));
                         // Entries below ki are zero because T is upper triangular.
-                        QQ.O<Complex<A>>(n - ki - 1, Complex<A>.Zero, vr.ColumnFrom(ki + 1, ivec));
+                        ArrayKernels.O<Complex<A>>(n - ki - 1, Complex<A>.Zero, vr.ColumnFrom(ki + 1, ivec));
                     }
                     else
                     {
@@ -946,7 +946,7 @@ namespace Extreme
                         remax = div(one, cabs1(vl[ii, ivec]));
                         operations.MultiplyInPlace(n - ki, remax, vl.ColumnFrom(ki, ivec));
                         // The leading ki entries of a left vector are zero.
-                        QQ.O<Complex<A>>(ki, Complex<A>.Zero, vl.Column(ivec));
+                        ArrayKernels.O<Complex<A>>(ki, Complex<A>.Zero, vl.Column(ivec));
                     }
                     else
                     {

@@ -871,7 +871,7 @@ namespace Extreme
                                         //                             A(j,j) = 0:  Set x(1:n) = 0, x(j) = 1, and
                                         //                             scale = 0, and compute a solution to A**T*x = 0.
                                         //
-                                        QQ.O<Complex<A>>(n, Complex<A>.Zero, x);
+                                        ArrayKernels.O<Complex<A>>(n, Complex<A>.Zero, x);
                                         i = n;
                                         x[j] = Complex<A>.One;
                                         scale = zero;
@@ -1044,7 +1044,7 @@ namespace Extreme
                                         //                             A(j,j) = 0:  Set x(1:n) = 0, x(j) = 1, and
                                         //                             scale = 0, and compute a solution to A**H*x = 0.
                                         //
-                                        QQ.O<Complex<A>>(n, Complex<A>.Zero, x);
+                                        ArrayKernels.O<Complex<A>>(n, Complex<A>.Zero, x);
                                         i = n;
                                         x[j] = Complex<A>.One;
                                         scale = zero;
@@ -1992,7 +1992,7 @@ namespace Extreme
                         x = workMatrix.Column(workColumn);
                         // Entries the copy below never fills must be zero, because the triangular
                         // solve and rank update read the whole blockWidth-by-rows3 block.
-                        QQ.O(workColumn, Complex<A>.Zero, x);
+                        ArrayKernels.O(workColumn, Complex<A>.Zero, x);
                     }
                     for (column = 0; blockSize > 0 && column <= order - 1 || blockSize < 0 && column >= order - 1; column = column + blockSize)
                     {
@@ -2083,7 +2083,7 @@ namespace Extreme
                         x = workMatrix.Column(workColumn);
                         // For the lower case only the strictly lower part is cleared, because the
                         // transposed A31 fills the upper triangle.
-                           QQ.O(blockSize - workColumn - 1, Complex<A>.Zero, x.From(workColumn + 1));
+                           ArrayKernels.O(blockSize - workColumn - 1, Complex<A>.Zero, x.From(workColumn + 1));
                     }
                     for (column = 0; blockSize > 0 && column <= order - 1 || blockSize < 0 && column >= order - 1; column = column + blockSize)
                     {

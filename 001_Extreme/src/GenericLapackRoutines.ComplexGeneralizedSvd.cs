@@ -33,7 +33,7 @@ namespace Extreme
             // Columns k..n-1 start as columns of the unit matrix.
             for (int j = k; j < n; j++)
             {
-                QQ.O(m, Complex<A>.Zero, a.Column(j));
+                ArrayKernels.O(m, Complex<A>.Zero, a.Column(j));
                 a[j, j] = Complex<A>.One;
             }
             for (int i = k - 1; i >= 0; i--)
@@ -48,7 +48,7 @@ namespace Extreme
                     CoreImplementations<A>.Blas.MultiplyInPlace(m - i - 1, -tau[i], a.ColumnFrom(i + 1, i));
                 a[i, i] = Complex<A>.One - tau[i];
                 // a(0:i-1, i) is zero.
-                QQ.O(i, Complex<A>.Zero, a.Column(i));
+                ArrayKernels.O(i, Complex<A>.Zero, a.Column(i));
             }
         }
 
@@ -173,7 +173,7 @@ namespace Extreme
             }
 
             // QR with column pivoting of b: b P = V [S11 S12; 0 0].
-            QQ.O<int>(n, 0, iwork);
+            ArrayKernels.O<int>(n, 0, iwork);
             O(p, n, b, iwork, tau, work, rwork, out info);
             // The same column order for a.
             O(forwrd, m, n, a, iwork);
@@ -191,7 +191,7 @@ namespace Extreme
             }
             // Clean up b.
             for (int j = 0; j <= l - 2; j++)
-                QQ.O(l - j - 1, czero, b.Column(j).From(j + 1));
+                ArrayKernels.O(l - j - 1, czero, b.Column(j).From(j + 1));
             if (p > l)
                 O(MatrixTriangle.Both, p - l, n, czero, czero, b.From(l, 0));
             if (wantq)
@@ -210,11 +210,11 @@ namespace Extreme
                 // Clean up b.
                 O(MatrixTriangle.Both, l, n - l, czero, czero, b);
                 for (int j = n - l; j < n; j++)
-                    QQ.O(l - (j - n + l) - 1, czero, b.Column(j).From(j - n + l + 1));
+                    ArrayKernels.O(l - (j - n + l) - 1, czero, b.Column(j).From(j - n + l + 1));
             }
 
             // QR with column pivoting of the first n-l columns of a: A11 P = U [T11 T12; 0 0].
-            QQ.O<int>(n - l, 0, iwork);
+            ArrayKernels.O<int>(n - l, 0, iwork);
             O(m, n - l, a, iwork, tau, work, rwork, out info);
             // The rank of A11.
             for (int i = 0; i < Math.Min(m, n - l); i++)
@@ -233,7 +233,7 @@ namespace Extreme
                 O(forwrd, n, n - l, q, iwork);
             // Clean up a.
             for (int j = 0; j <= k - 2; j++)
-                QQ.O(k - j - 1, czero, a.Column(j).From(j + 1));
+                ArrayKernels.O(k - j - 1, czero, a.Column(j).From(j + 1));
             if (m > k)
                 O(MatrixTriangle.Both, m - k, n - l, czero, czero, a.From(k, 0));
             if (n - l > k)
@@ -244,7 +244,7 @@ namespace Extreme
                     FB(MatrixOperationSide.Right, TransposeOperation.ConjugateTranspose, n, n - l, k, a, tau, q, work, out info);
                 O(MatrixTriangle.Both, k, n - l - k, czero, czero, a);
                 for (int j = n - l - k; j < n - l; j++)
-                    QQ.O(k - (j - n + l + k) - 1, czero, a.Column(j).From(j - n + l + k + 1));
+                    ArrayKernels.O(k - (j - n + l + k) - 1, czero, a.Column(j).From(j - n + l + k + 1));
             }
             if (m > k)
             {
@@ -254,7 +254,7 @@ namespace Extreme
                     O(MatrixOperationSide.Right, TransposeOperation.None, m, m - k, Math.Min(m - k, l), a.From(k, n - l), tau, u.From(0, k), work, out info);
                 // Clean up.
                 for (int j = n - l; j < n; j++)
-                    QQ.O(m - (j - n + k + l) - 1, czero, a.Column(j).From(j - n + k + l + 1));
+                    ArrayKernels.O(m - (j - n + k + l) - 1, czero, a.Column(j).From(j - n + k + l + 1));
             }
         }
 

@@ -708,7 +708,7 @@ namespace Extreme
             else if (norm == MatrixNorm.InfinityNorm)
             {
                 // Find the infinity norm as the largest row sum.
-                QQ.O<A>(m, Operations<A>.Zero, work);
+                ArrayKernels.O<A>(m, Operations<A>.Zero, work);
 
                 for (j = 0; j < n; j++)
                 {

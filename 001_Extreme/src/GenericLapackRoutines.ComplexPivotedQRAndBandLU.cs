@@ -473,7 +473,7 @@ internal partial class GenericLapackRoutines<A>
         while (j < Math.Min(kv + 1, n))
         {
             var abj = ab.Column(j);
-            QQ.O<Complex<A>>(kl - (kv - j) - 1, Complex<A>.Zero, abj.From(kv - j + 1));
+            ArrayKernels.O<Complex<A>>(kl - (kv - j) - 1, Complex<A>.Zero, abj.From(kv - j + 1));
             j = j + 1;
         }
         //*  JU is the index of the last column affected by the current stage
@@ -487,7 +487,7 @@ internal partial class GenericLapackRoutines<A>
             {
                 // Column j + kv + 1 enters the band through fill-in in this step, so its kl extra
                 // rows are cleared before any update writes into them.
-                QQ.O<Complex<A>>(kl, Complex<A>.Zero, ab.Column(j + kv + 1));
+                ArrayKernels.O<Complex<A>>(kl, Complex<A>.Zero, ab.Column(j + kv + 1));
             }
             //*  Find pivot and test for singularity. KM is the number of
             //*  subdiagonal elements in the current column.

@@ -48,7 +48,7 @@ namespace Extreme {
                         rowSlice = matrix.Row(row);
                         pivotRow = (pivots[pivotIndex] - 1);
                         if (pivotRow != row) {
-                            QQ.AB<Complex<A>>(32 - column + column, rowSlice.From(column), matrix.RowFrom(pivotRow, column));
+                            ArrayKernels.AB<Complex<A>>(32 - column + column, rowSlice.From(column), matrix.RowFrom(pivotRow, column));
                         }
                     }
                 }
@@ -63,7 +63,7 @@ namespace Extreme {
                     rowSlice = matrix.Row(row);
                     pivotRow = (pivots[pivotIndex] - 1);
                     if (pivotRow != row) {
-                        QQ.AB<Complex<A>>(columnCount - blockEnd + 1, rowSlice.From(blockEnd - 1), matrix.RowFrom(pivotRow, blockEnd - 1));
+                        ArrayKernels.AB<Complex<A>>(columnCount - blockEnd + 1, rowSlice.From(blockEnd - 1), matrix.RowFrom(pivotRow, blockEnd - 1));
                     }
                 }
             }

@@ -238,7 +238,7 @@ namespace Extreme
             if (kase == 0)
             {
                 // The first vector has every entry 1/n; for example, n = 4 gives 0.25 each.
-                QQ.O<A>(n, Operations<A>.Divide.Invoke(Operations<A>.One, Operations<A>.FromInt32.Invoke(n)), x);
+                ArrayKernels.O<A>(n, Operations<A>.Divide.Invoke(Operations<A>.One, Operations<A>.FromInt32.Invoke(n)), x);
                 kase = (1);
                 isave[0] = 1;
                 return;
@@ -327,7 +327,7 @@ namespace Extreme
             }
             if (unitVector)
             {
-                QQ.O<A>(n, Operations<A>.Zero, x);
+                ArrayKernels.O<A>(n, Operations<A>.Zero, x);
                 x[isave[1] - (1)] = Operations<A>.One;
                 kase = (1);
                 isave[0] = 3;

@@ -460,7 +460,7 @@ namespace Extreme
                         // Row 0 of each shifted column must be zero, because Q has the unit matrix
                         // in its first row and column.
                         a[0, j] = Complex<A>.Zero;
-                        QQ.O<Complex<A>>(m - j - 1, a.ColumnFrom(j + 1, j - 1), a.Column(j).From(j + 1));
+                        ArrayKernels.O<Complex<A>>(m - j - 1, a.ColumnFrom(j + 1, j - 1), a.Column(j).From(j + 1));
                     }
 
                     // Set the first row and column of Q to those of the unit matrix.
@@ -640,7 +640,7 @@ namespace Extreme
                 {
                     // The lower-left part is cleared because the unblocked call builds rows from
                     // kk on only in columns from kk on.
-                    QQ.O<Complex<A>>(m - kk, Complex<A>.Zero, a.Column(j).From(kk));
+                    ArrayKernels.O<Complex<A>>(m - kk, Complex<A>.Zero, a.Column(j).From(kk));
                 }
             }
             else
@@ -680,7 +680,7 @@ namespace Extreme
                     {
                         // The columns to the left of the block within rows i..i+ib-1 are zero in
                         // Q.
-                        QQ.O<Complex<A>>(ib, Complex<A>.Zero, a.Column(j).From(i));
+                        ArrayKernels.O<Complex<A>>(ib, Complex<A>.Zero, a.Column(j).From(i));
                     }
                 }
             }
@@ -754,7 +754,7 @@ namespace Extreme
                 // Initialise rows k+1:m to rows of the unit matrix
                 for (j = 0; j <= n - 1; j++)
                 {
-                    QQ.O<Complex<A>>(m - k, Complex<A>.Zero, a.Column(j).From(k));
+                    ArrayKernels.O<Complex<A>>(m - k, Complex<A>.Zero, a.Column(j).From(k));
                     if ((j >= k) & (j < m))
                     {
                         a[j, j] = Complex<A>.One;
@@ -792,7 +792,7 @@ namespace Extreme
                 a[i, i] = (Complex<A>.One - Complex<A>.Conjugate(tau[i]));
 
                 // Set A(i,1:i-1) to zero
-                QQ.O<Complex<A>>(i, Complex<A>.Zero, row);
+                ArrayKernels.O<Complex<A>>(i, Complex<A>.Zero, row);
             }
         }
 

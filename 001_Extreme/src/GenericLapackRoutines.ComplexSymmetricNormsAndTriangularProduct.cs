@@ -63,7 +63,7 @@ namespace Extreme {
                     // The lower case clears work itself, because work[j] collects contributions
                     // from earlier columns before column j adds its own diagonal and
                     // below-diagonal part.
-                    QQ.O<A>(n, Operations<A>.Zero, work);
+                    ArrayKernels.O<A>(n, Operations<A>.Zero, work);
                     i = n;
                     for (j = 0; j < n; ++j) {
                         column = a.Column(j);
@@ -163,7 +163,7 @@ namespace Extreme {
                         if (Operations<A>.LessThan.Invoke(value, sum) || Operations<A>.IsNaN(sum)) value = sum;
                     }
                 } else {
-                    QQ.O<A>(n, Operations<A>.Zero, work);
+                    ArrayKernels.O<A>(n, Operations<A>.Zero, work);
                     i = n;
                     for (j = 0; j < n; ++j) {
                         column = a.Column(j);

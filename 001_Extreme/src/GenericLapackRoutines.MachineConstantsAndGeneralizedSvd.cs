@@ -387,7 +387,7 @@ namespace Extreme
       else
       {
         // A zero in iwork marks every column as free to move during column-pivoted QR of b.
-        QQ.O<int>(n, 0, iwork);
+        ArrayKernels.O<int>(n, 0, iwork);
         GenericLapackRoutines<A>.Z(p, n, b, iwork, tau, work, out info);
         // The column order chosen while pivoting b must also be applied to a, so that both
         // matrices keep the same columns.
@@ -409,7 +409,7 @@ namespace Extreme
           GenericLapackRoutines<A>.DORG2R(p, p, Math.Min(p, n), v, tau, work, out info);
         }
         for (int j = 0; j <= l - 2; ++j)
-          QQ.O<A>(l - j - 1, Mathematics.Operations<A>.Zero, b.Column(j).From(j + 1));
+          ArrayKernels.O<A>(l - j - 1, Mathematics.Operations<A>.Zero, b.Column(j).From(j + 1));
         if (p > l)
           GenericLapackRoutines<A>.O(MatrixTriangle.Both, p - l, n, Mathematics.Operations<A>.Zero, Mathematics.Operations<A>.Zero, b.From(l, 0));
         if (wantq)
@@ -427,10 +427,10 @@ namespace Extreme
             GenericLapackRoutines<A>.FB(MatrixOperationSide.Right, TransposeOperation.Transpose, n, n, l, b, tau, q, work, out info);
           GenericLapackRoutines<A>.O(MatrixTriangle.Both, l, n - l, Mathematics.Operations<A>.Zero, Mathematics.Operations<A>.Zero, b);
           for (int j = n - l; j < n; ++j)
-            QQ.O<A>(l - (j - n + l) - 1, Mathematics.Operations<A>.Zero, b.Column(j).From(j - n + l + 1));
+            ArrayKernels.O<A>(l - (j - n + l) - 1, Mathematics.Operations<A>.Zero, b.Column(j).From(j - n + l + 1));
         }
         // Clearing iwork again lets only the first n-l columns of a be pivoted in the second QR.
-        QQ.O<int>(n - l, 0, iwork);
+        ArrayKernels.O<int>(n - l, 0, iwork);
         GenericLapackRoutines<A>.Z(m, n - l, a, iwork, tau, work, out info);
         k = 0;
         for (int i = 0; i < Math.Min(m, n - l); ++i)
@@ -450,7 +450,7 @@ namespace Extreme
         if (wantq)
           GenericLapackRoutines<A>.O(forwrd, n, n - l, q, iwork);
         for (int j = 0; j <= k - 2; ++j)
-          QQ.O<A>(k - j - 1, Mathematics.Operations<A>.Zero, a.Column(j).From(j + 1));
+          ArrayKernels.O<A>(k - j - 1, Mathematics.Operations<A>.Zero, a.Column(j).From(j + 1));
         if (m > k)
           GenericLapackRoutines<A>.O(MatrixTriangle.Both, m - k, n - l, Mathematics.Operations<A>.Zero, Mathematics.Operations<A>.Zero, a.From(k, 0));
         if (n - l > k)
@@ -460,7 +460,7 @@ namespace Extreme
             GenericLapackRoutines<A>.FB(MatrixOperationSide.Right, TransposeOperation.Transpose, n, n - l, k, a, tau, q, work, out info);
           GenericLapackRoutines<A>.O(MatrixTriangle.Both, k, n - l - k, Mathematics.Operations<A>.Zero, Mathematics.Operations<A>.Zero, a);
           for (int j = n - l - k; j < n - l; ++j)
-            QQ.O<A>(k - (j - n + l + k) - 1, Mathematics.Operations<A>.Zero, a.Column(j).From(j - n + l + k + 1));
+            ArrayKernels.O<A>(k - (j - n + l + k) - 1, Mathematics.Operations<A>.Zero, a.Column(j).From(j - n + l + k + 1));
         }
         // Factors the block of a below row k and in the last l columns, and applies that factor to
         // u.
@@ -470,7 +470,7 @@ namespace Extreme
           if (wantu)
             GenericLapackRoutines<A>.DORM2R(MatrixOperationSide.Right, TransposeOperation.None, m, m - k, Math.Min(m - k, l), a.From(k, n - l), tau, u.From(0, k), work, out info);
           for (int j = n - l; j < n; ++j)
-            QQ.O<A>(m - (j - n + k + l) - 1, Mathematics.Operations<A>.Zero, a.Column(j).From(j - n + k + l + 1));
+            ArrayKernels.O<A>(m - (j - n + k + l) - 1, Mathematics.Operations<A>.Zero, a.Column(j).From(j - n + k + l + 1));
         }
       }
     }

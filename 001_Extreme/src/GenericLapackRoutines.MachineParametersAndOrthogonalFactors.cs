@@ -823,7 +823,7 @@ namespace Extreme
             for (J = K; J < N; J++)
             {
                 COLUMN = A.Column(J);
-                QQ.O<A>(M, Operations<A>.Zero, COLUMN);
+                ArrayKernels.O<A>(M, Operations<A>.Zero, COLUMN);
                 A[J, J] = Operations<A>.One;
             }
 
@@ -847,7 +847,7 @@ namespace Extreme
                 A[I, I] = Operations<A>.Subtract(Operations<A>.One, TAU[I]);
 
                 // Set A(1:i-1,i) to zero
-                QQ.O<A>(I, Operations<A>.Zero, COLUMN);
+                ArrayKernels.O<A>(I, Operations<A>.Zero, COLUMN);
             }
         }
         #endregion
@@ -947,7 +947,7 @@ namespace Extreme
                 for (J = KK; J < N; J++)
                 {
                     COLUMN = A.Column(J);
-                    QQ.O<A>(KK, Operations<A>.Zero, COLUMN);
+                    ArrayKernels.O<A>(KK, Operations<A>.Zero, COLUMN);
                 }
             }
             else
@@ -982,7 +982,7 @@ namespace Extreme
                     for (J = I; J < I + IB; J++)
                     {
                         COLUMN = A.Column(J);
-                        QQ.O<A>(I, Operations<A>.Zero, COLUMN);
+                        ArrayKernels.O<A>(I, Operations<A>.Zero, COLUMN);
                     }
                 }
             }
@@ -1058,11 +1058,11 @@ namespace Extreme
             for (J = IHI - 1; J >= ILO; J--)
             {
                 COLUMN = A.Column(J);
-                QQ.O<A>(J, Operations<A>.Zero, COLUMN);
+                ArrayKernels.O<A>(J, Operations<A>.Zero, COLUMN);
                 // Column J takes reflector entries J+1..IHI-1 from column J-1. With IHI = J+1 the
                 // count is zero.
-                QQ.O<A>(IHI - J - 1, A.ColumnFrom(J + 1, J - 1), COLUMN.From(J + 1));
-                QQ.O<A>(N - IHI, Operations<A>.Zero, COLUMN.From(IHI));
+                ArrayKernels.O<A>(IHI - J - 1, A.ColumnFrom(J + 1, J - 1), COLUMN.From(J + 1));
+                ArrayKernels.O<A>(N - IHI, Operations<A>.Zero, COLUMN.From(IHI));
             }
 
             // Rows and columns outside ILO..IHI-1 become identity, because Q acts there as the
@@ -1070,14 +1070,14 @@ namespace Extreme
             for (J = 0; J < ILO; J++)
             {
                 COLUMN = A.Column(J);
-                QQ.O<A>(N, Operations<A>.Zero, COLUMN);
+                ArrayKernels.O<A>(N, Operations<A>.Zero, COLUMN);
                 A[J, J] = Operations<A>.One;
             }
 
             for (J = IHI; J < N; J++)
             {
                 COLUMN = A.Column(J);
-                QQ.O<A>(N, Operations<A>.Zero, COLUMN);
+                ArrayKernels.O<A>(N, Operations<A>.Zero, COLUMN);
                 A[J, J] = Operations<A>.One;
             }
 
@@ -1136,7 +1136,7 @@ namespace Extreme
                 for (J = 0; J < N; J++)
                 {
                     COLUMN = A.Column(J);
-                    QQ.O<A>(M - K, Operations<A>.Zero, COLUMN.From(K));
+                    ArrayKernels.O<A>(M - K, Operations<A>.Zero, COLUMN.From(K));
                     if ((J + 1 > K) && (J < M))
                         A[J, J] = Operations<A>.One;
                 }
@@ -1159,7 +1159,7 @@ namespace Extreme
                 A[I, I] = Operations<A>.Subtract(Operations<A>.One, TAU[I]);
 
                 // Set A(i,1:i-1) to zero
-                QQ.O<A>(I, Operations<A>.Zero, ROW);
+                ArrayKernels.O<A>(I, Operations<A>.Zero, ROW);
             }
         }
         #endregion
@@ -1259,7 +1259,7 @@ namespace Extreme
                 for (J = 0; J < KK; J++)
                 {
                     COLUMN = A.Column(J);
-                    QQ.O<A>(M - KK, Operations<A>.Zero, COLUMN.From(KK));
+                    ArrayKernels.O<A>(M - KK, Operations<A>.Zero, COLUMN.From(KK));
                 }
             }
             else
@@ -1294,7 +1294,7 @@ namespace Extreme
                     for (J = 0; J < I; J++)
                     {
                         COLUMN = A.Column(J);
-                        QQ.O<A>(IB, Operations<A>.Zero, COLUMN.From(I));
+                        ArrayKernels.O<A>(IB, Operations<A>.Zero, COLUMN.From(I));
                     }
                 }
             }

@@ -417,7 +417,7 @@ namespace Extreme
                                 else
                                 {
 
-                                    QQ.O<A>(n, zero, x);
+                                    ArrayKernels.O<A>(n, zero, x);
                                     i = n;
                                     x[j] = one;
                                     xj = one;
@@ -619,7 +619,7 @@ namespace Extreme
                                     else
                                     {
 
-                                        QQ.O<A>(n, zero, x);
+                                        ArrayKernels.O<A>(n, zero, x);
                                         i = n;
                                         x[j] = one;
                                         scale = zero;

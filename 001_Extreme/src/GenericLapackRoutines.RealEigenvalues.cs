@@ -438,7 +438,7 @@ namespace Extreme
             {
                 // With job 'N', every scale entry is set to 1.0, so later back-transformations see
                 // an identity balancing.
-                QQ.O<A>(n, one, scale);
+                ArrayKernels.O<A>(n, one, scale);
                 ilo = k + 1;
                 ihi = l;
 
@@ -555,7 +555,7 @@ namespace Extreme
 
             // Every index in the active block starts with a scale factor of 1.0. Indices outside
             // it keep the permutation values written above.
-            QQ.O<A>(l - k, one, scale.From(k));
+            ArrayKernels.O<A>(l - k, one, scale.From(k));
 
             // Job 'P' stops after permuting, and no diagonal scaling is applied.
             if (job == 'P')
@@ -825,8 +825,8 @@ namespace Extreme
                 return;
 
             // Set elements 1:ilo-1 and ihi:n-1 of TAU to zero
-            QQ.O<A>(ilo - 1, zero, tau);
-            QQ.O<A>(n - Math.Max(1, ihi), zero, tau.From(Math.Max(1, ihi) - 1));
+            ArrayKernels.O<A>(ilo - 1, zero, tau);
+            ArrayKernels.O<A>(n - Math.Max(1, ihi), zero, tau.From(Math.Max(1, ihi) - 1));
 
             nh = ihi - ilo + 1;
 
@@ -1556,7 +1556,7 @@ namespace Extreme
 					maxIndex = lapack.AbsoluteMaxIndex(ki + 1, (ArraySlice<A>)vr.Column(col));
 					remax = div(one, Operations<A>.Abs(vr[maxIndex, col]));
 					lapack.MultiplyInPlace(ki + 1, remax, (ArraySlice<A>)vr.Column(col));
-					QQ.O<A>(n - ki - 1, zero, vr.ColumnFrom(ki + 1, col));
+					ArrayKernels.O<A>(n - ki - 1, zero, vr.ColumnFrom(ki + 1, col));
 				  }
 				  else
 				  {
@@ -1794,7 +1794,7 @@ namespace Extreme
 					remax = div(one, Operations<A>.Abs(vl[maxIndex, col]));
 					  lapack.MultiplyInPlace(n - ki, remax, (ArraySlice<A>)vl.ColumnFrom(ki, col));
 					// Entries above ki are zero for a left vector of a quasi-triangular matrix.
-					QQ.O<A>(ki, zero, vl.Column(col));
+					ArrayKernels.O<A>(ki, zero, vl.Column(col));
 				  }
 				  else
 				  {

@@ -40,13 +40,13 @@ namespace Extreme
             bsiz1 = Operations<A>.ToInt32(Operations<A>.Add(Operations<A>.FromDouble(0.5), Operations<A>.Sqrt(Operations<A>.FromInt32(qptr[curr + 1] - qptr[curr]))));
             bsiz2 = Operations<A>.ToInt32(Operations<A>.Add(Operations<A>.FromDouble(0.5), Operations<A>.Sqrt(Operations<A>.FromInt32(qptr[curr + 2] - qptr[curr + 1]))));
             // Positions of z outside the two blocks are set to zero.
-            QQ.O(mid - bsiz1, Operations<A>.Zero, z);
+            ArrayKernels.O(mid - bsiz1, Operations<A>.Zero, z);
             // This starts at the last entry of the first block's first column and steps by bsiz1,
             // which picks out that block's last row. The next copy starts at the second block's
             // first entry and takes its first row.
             Mathematics.Generic.CoreImplementations<A>.Blas.Copy(bsiz1, q.From(qptr[curr] + bsiz1 - 2, bsiz1), z.From(mid - bsiz1));
             Mathematics.Generic.CoreImplementations<A>.Blas.Copy(bsiz2, q.From(qptr[curr + 1] - 1, bsiz2), z.From(mid));
-            QQ.O(n - mid - bsiz2, Operations<A>.Zero, z.From(mid + bsiz2));
+            ArrayKernels.O(n - mid - bsiz2, Operations<A>.Zero, z.From(mid + bsiz2));
 
 
             // loop thru remaining levels 1 -> curlvl.

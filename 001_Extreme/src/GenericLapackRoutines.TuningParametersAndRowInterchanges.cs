@@ -963,7 +963,7 @@ namespace Extreme
                         // A row whose pivot is itself needs no swap, so the copy is skipped.
                         if (pivotRow != row)
                         {
-                            QQ.AB<A>(32,
+                            ArrayKernels.AB<A>(32,
                                 rowSlice.From(column),
                                 matrix.RowFrom(pivotRow,
                                     column));
@@ -989,7 +989,7 @@ namespace Extreme
                     pivotRow = pivots[pivotIndex] - 1;
                     if (pivotRow != row)
                     {
-                        QQ.AB<A>(columns - blockedColumns + 1,
+                        ArrayKernels.AB<A>(columns - blockedColumns + 1,
                             rowSlice.From(blockedColumns - 1),
                             matrix.RowFrom(pivotRow,
                                 blockedColumns - 1));

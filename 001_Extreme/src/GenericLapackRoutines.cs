@@ -105,7 +105,7 @@ namespace Extreme
             // First call: work becomes the uniform vector with every entry 1/count, so for count 4
             // each entry is 0.25.
             if (request == 0) {
-                QQ.O<Complex<A>>(count, new Complex<A>(Operations<A>.Divide.Invoke(Operations<A>.One, Operations<A>.FromInt32.Invoke(count))), work);
+                ArrayKernels.O<Complex<A>>(count, new Complex<A>(Operations<A>.Divide.Invoke(Operations<A>.One, Operations<A>.FromInt32.Invoke(count))), work);
                 request = 1;
                 saved[0] = 1;
                 return;
@@ -188,7 +188,7 @@ namespace Extreme
                     return;
             }
             if (setUnitVector) {
-                QQ.O<Complex<A>>(count, Complex<A>.Zero, work);
+                ArrayKernels.O<Complex<A>>(count, Complex<A>.Zero, work);
                 work[saved[1] - 1] = Complex<A>.One;
                 request = 1;
                 saved[0] = 3;

@@ -189,7 +189,7 @@ namespace Extreme { internal partial class GenericLapackRoutines<A> {
             while (j < n) {
                 bColumn = b.Column(j);           
                 aColumn = a.Column(j);
-                QQ.O(
+                ArrayKernels.O(
                     Math.Min(j+1, m),
                     aColumn, bColumn);
                 j = (j + 1);
@@ -202,7 +202,7 @@ namespace Extreme { internal partial class GenericLapackRoutines<A> {
                     
                     bColumn = b.Column(j);
                     aColumn = a.Column(j);
-                    QQ.O(
+                    ArrayKernels.O(
                         m - j,
                         aColumn.From(j), bColumn.From(j));
 
@@ -214,7 +214,7 @@ namespace Extreme { internal partial class GenericLapackRoutines<A> {
                     
                     bColumn = b.Column(j);
                     aColumn = a.Column(j);
-                    QQ.O(
+                    ArrayKernels.O(
                         m,
                         aColumn, bColumn);
 

@@ -794,7 +794,7 @@ namespace Extreme
                         remax = 1d / cabs1(vr[ii, ivec]);
                         operations.MultiplyInPlace(ki + 1, remax, vr.Column(ivec));
                         // Entries below ki are zero because T is upper triangular.
-                        QQ.O<VEC>(n - ki - 1, VEC.Zero, vr.ColumnFrom(ki + 1, ivec));
+                        ArrayKernels.O<VEC>(n - ki - 1, VEC.Zero, vr.ColumnFrom(ki + 1, ivec));
                     }
                     else
                     {
@@ -869,7 +869,7 @@ namespace Extreme
                         remax = 1d / cabs1(vl[ii, ivec]);
                         operations.MultiplyInPlace(n - ki, remax, vl.ColumnFrom(ki, ivec));
                         // The leading ki entries of a left vector are zero.
-                        QQ.O<VEC>(ki, VEC.Zero, vl.Column(ivec));
+                        ArrayKernels.O<VEC>(ki, VEC.Zero, vl.Column(ivec));
                     }
                     else
                     {

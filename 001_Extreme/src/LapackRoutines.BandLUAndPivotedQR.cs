@@ -532,7 +532,7 @@ namespace Extreme
                 // Columns ku+1..kv have band slots above their stored band that pivoting can fill
                 // later. These slots must start at zero, because row swaps bring their contents
                 // into U.
-                QQ.O<double>(kl-(kv-j)-1, 0, column.From(kv-j+1));
+                ArrayKernels.O<double>(kl-(kv-j)-1, 0, column.From(kv-j+1));
 			}
 
 			// JU is the index of the last column affected by the
@@ -550,7 +550,7 @@ namespace Extreme
                 {
                     // Column j+kv+1 first enters the band at this step. Its fill-in rows must be
                     // cleared before a swap can move values into them.
-                    QQ.O<double>(kl, 0, a.Column(j + kv + 1));
+                    ArrayKernels.O<double>(kl, 0, a.Column(j + kv + 1));
                 }
 
                 km = Math.Min(kl, m - j - 1);
@@ -687,21 +687,21 @@ namespace Extreme
                     var column = work13.Column(j);
                     // Only the strictly upper part of WORK13 is cleared here. The lower triangle
                     // is overwritten from A13 in each block before it is used.
-                    QQ.O<double>(j, 0d, column);
+                    ArrayKernels.O<double>(j, 0d, column);
                 }
 
 				// Zero the subdiagonal elements of the work array WORK31.
 				for (j = 0; j < nb; j++)
                 {
                     var columnj = work31.Column(j);
-                    QQ.O<double>(nb - j - 1, 0d, columnj.From(j + 1));
+                    ArrayKernels.O<double>(nb - j - 1, 0d, columnj.From(j + 1));
                 }
 
 				// Set fill-in elements in columns ku+2 to kv to zero.
 				for (j = ku + 1; j < Math.Min(kv + 1, n); j++)
                 {
                     var column = a.Column(j);
-                    QQ.O<double>(kl - (kv - j) - 1, 0, column.From(kv - j + 1));
+                    ArrayKernels.O<double>(kl - (kv - j) - 1, 0, column.From(kv - j + 1));
 				}
 
 				ju = 1;
@@ -734,7 +734,7 @@ namespace Extreme
 					{
 						// Set fill-in elements in column jj + kv + 1 to zero.
 						if (jj + kv + 1 < n)
-							QQ.O<double>(kl, 0, a.Column(jj + kv + 1));
+							ArrayKernels.O<double>(kl, 0, a.Column(jj + kv + 1));
 
 						km = Math.Min(kl, m - jj - 1);
 

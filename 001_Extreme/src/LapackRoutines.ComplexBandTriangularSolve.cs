@@ -598,7 +598,7 @@ namespace Extreme
                                         //                             A(j,j) = 0:  Set x(1:n) = 0, x(j) = 1, and
                                         //                             scale = 0, and compute a solution to A**T*x = 0.
                                         //
-                                        QQ.O<DoubleComplex>(n, DoubleComplex.Zero, x);
+                                        ArrayKernels.O<DoubleComplex>(n, DoubleComplex.Zero, x);
                                         i = n;
                                         x[j] = DoubleComplex.One;
                                         scale = 0.0;
@@ -740,7 +740,7 @@ namespace Extreme
                                         //                             A(j,j) = 0:  Set x(1:n) = 0, x(j) = 1, and
                                         //                             scale = 0, and compute a solution to A**H*x = 0.
                                         //
-                                        QQ.O<DoubleComplex>(n, DoubleComplex.Zero, x);
+                                        ArrayKernels.O<DoubleComplex>(n, DoubleComplex.Zero, x);
                                         i = n;
                                         x[j] = DoubleComplex.One;
                                         scale = 0.0;

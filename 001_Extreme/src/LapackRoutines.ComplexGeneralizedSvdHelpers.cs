@@ -88,7 +88,7 @@ namespace Extreme
                     // the cycle closes back on its start.
                     while (permutation[next] <= 0)
                     {
-                        QQ.Z<DoubleComplex>(rows, x.Column(j), x.Column(next));
+                        ArrayKernels.Z<DoubleComplex>(rows, x.Column(j), x.Column(next));
                         permutation[next] = -permutation[next];
                         j = next;
                         next = permutation[next] - 1;
@@ -107,7 +107,7 @@ namespace Extreme
                     int j = permutation[i] - 1;
                     while (j != i)
                     {
-                        QQ.Z<DoubleComplex>(rows, column, x.Column(j));
+                        ArrayKernels.Z<DoubleComplex>(rows, column, x.Column(j));
                         permutation[j] = -permutation[j];
                         j = permutation[j] - 1;
                     }

@@ -149,7 +149,7 @@ namespace Extreme
 
         // The entries F(0:k+1, k) are cleared first. The product above fills only rows k+1 onward,
         // and the update below accumulates into the whole column.
-        QQ.O<DoubleComplex>(k + 1, DoubleComplex.Zero, f.Column(k));
+        ArrayKernels.O<DoubleComplex>(k + 1, DoubleComplex.Zero, f.Column(k));
 
         // Incremental update of F.
         j = k + 1;

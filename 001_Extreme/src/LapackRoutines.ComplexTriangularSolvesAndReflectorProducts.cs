@@ -583,7 +583,7 @@ namespace Extreme
 			// begin as identity columns before the reflectors are applied.
 			for (var column = reflectors; column < columns; column++)
 			{
-				QQ.O(rows, DoubleComplex.Zero, matrix.Column(column));
+				ArrayKernels.O(rows, DoubleComplex.Zero, matrix.Column(column));
 				matrix[column, column] = DoubleComplex.One;
 			}
 
@@ -605,7 +605,7 @@ namespace Extreme
 				// diagonal and -tau·v below it.
 				matrix[index, index] = Extreme.Mathematics.Generic.DoubleComplexOperations.Subtract(DoubleComplex.One, tau[index]);
 				// Rows above the diagonal in this column are zero in Q.
-				QQ.O(index, DoubleComplex.Zero, currentColumn);
+				ArrayKernels.O(index, DoubleComplex.Zero, currentColumn);
 			}
 		}
 	}

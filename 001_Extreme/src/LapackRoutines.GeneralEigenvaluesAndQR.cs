@@ -79,7 +79,7 @@ namespace Extreme
             {
                 // With job 'N', every scale entry is set to 1.0, so later back-transformations see
                 // an identity balancing.
-                QQ.O<double>(n, 1, scale);
+                ArrayKernels.O<double>(n, 1, scale);
                 ilo = k + 1;
                 ihi = l;
 
@@ -196,7 +196,7 @@ namespace Extreme
 
             // Every index in the active block starts with a scale factor of 1.0. Indices outside
             // it keep the permutation values written above.
-            QQ.O<double>(l - k, 1, scale.From(k));
+            ArrayKernels.O<double>(l - k, 1, scale.From(k));
 
             // Job 'P' stops after permuting, and no diagonal scaling is applied.
             if (job == 'P')
@@ -453,8 +453,8 @@ namespace Extreme
                 return;
 
             // Set elements 1:ilo-1 and ihi:n-1 of TAU to zero
-            QQ.O<double>(ilo - 1, 0, tau);
-            QQ.O<double>(n - Math.Max(1, ihi), 0, tau.From(Math.Max(1, ihi) - 1));
+            ArrayKernels.O<double>(ilo - 1, 0, tau);
+            ArrayKernels.O<double>(n - Math.Max(1, ihi), 0, tau.From(Math.Max(1, ihi) - 1));
 
             nh = ihi - ilo + 1;
 

@@ -560,7 +560,7 @@ namespace Extreme
                         x = workMatrix.Column(workColumn);
                         // Entries the copy below never fills must be zero, because the triangular
                         // solve and rank update read the whole blockWidth-by-rows3 block.
-                        QQ.O(workColumn, DoubleComplex.Zero, x);
+                        ArrayKernels.O(workColumn, DoubleComplex.Zero, x);
                     }
                     for (column = 0; blockSize > 0 && column <= order - 1 || blockSize < 0 && column >= order - 1; column = column + blockSize)
                     {
@@ -673,7 +673,7 @@ namespace Extreme
                         x = workMatrix.Column(workColumn);
                         // For the lower case only the strictly lower part is cleared, because the
                         // transposed A31 fills the upper triangle.
-                        QQ.O(blockSize - workColumn - 1,  DoubleComplex.Zero,
+                        ArrayKernels.O(blockSize - workColumn - 1,  DoubleComplex.Zero,
                            x.From(workColumn + 1));
                     }
                     for (column = 0; blockSize > 0 && column <= order - 1 || blockSize < 0 && column >= order - 1; column = column + blockSize)

@@ -531,7 +531,7 @@ namespace Extreme
             for (J = K; J < N; J++)
             {
                 COLUMN = A.Column(J);
-                QQ.O<double>(M, 0.0, COLUMN);
+                ArrayKernels.O<double>(M, 0.0, COLUMN);
                 A[J, J] = 1.0;
             }
 
@@ -555,7 +555,7 @@ namespace Extreme
                 A[I, I] = 1.0 - TAU[I];
 
                 // Set A(1:i-1,i) to zero
-                QQ.O<double>(I, 0.0, COLUMN);
+                ArrayKernels.O<double>(I, 0.0, COLUMN);
             }
         }
         #endregion
@@ -655,7 +655,7 @@ namespace Extreme
                 for (J = KK; J < N; J++)
                 {
                     COLUMN = A.Column(J);
-                    QQ.O<double>(KK, 0.0, COLUMN);
+                    ArrayKernels.O<double>(KK, 0.0, COLUMN);
                 }
             }
             else
@@ -690,7 +690,7 @@ namespace Extreme
                     for (J = I; J < I + IB; J++)
                     {
                         COLUMN = A.Column(J);
-                        QQ.O<double>(I, 0.0, COLUMN);
+                        ArrayKernels.O<double>(I, 0.0, COLUMN);
                     }
                 }
             }
@@ -766,11 +766,11 @@ namespace Extreme
             for (J = IHI - 1; J >= ILO; J--)
             {
                 COLUMN = A.Column(J);
-                QQ.O<double>(J, 0.0, COLUMN);
+                ArrayKernels.O<double>(J, 0.0, COLUMN);
                 // Column J takes reflector entries J+1..IHI-1 from column J-1. With IHI = J+1 the
                 // count is zero.
-                QQ.O<double>(IHI - J - 1, A.ColumnFrom(J + 1, J - 1), COLUMN.From(J + 1));
-                QQ.O<double>(N - IHI, 0.0, COLUMN.From(IHI));
+                ArrayKernels.O<double>(IHI - J - 1, A.ColumnFrom(J + 1, J - 1), COLUMN.From(J + 1));
+                ArrayKernels.O<double>(N - IHI, 0.0, COLUMN.From(IHI));
             }
 
             // Rows and columns outside ILO..IHI-1 become identity, because Q acts there as the
@@ -778,14 +778,14 @@ namespace Extreme
             for (J = 0; J < ILO; J++)
             {
                 COLUMN = A.Column(J);
-                QQ.O<double>(N, 0.0, COLUMN);
+                ArrayKernels.O<double>(N, 0.0, COLUMN);
                 A[J, J] = 1.0;
             }
 
             for (J = IHI; J < N; J++)
             {
                 COLUMN = A.Column(J);
-                QQ.O<double>(N, 0.0, COLUMN);
+                ArrayKernels.O<double>(N, 0.0, COLUMN);
                 A[J, J] = 1.0;
             }
 

@@ -467,7 +467,7 @@ namespace Extreme
                                     /* A(j,j) = 0:  Set x(1:n) = 0, x(j) = 1, and */
                                     /* scale = 0, and compute a solution to A*x = 0. */
 
-                                    QQ.O<double>(n, 0, x);
+                                    ArrayKernels.O<double>(n, 0, x);
                                     i = n;
                                     x[j] = 1;
                                     xj = 1;
@@ -697,7 +697,7 @@ namespace Extreme
                                         /* A(j,j) = 0:  Set x(1:n) = 0, x(j) = 1, and */
                                         /* scale = 0, and compute a solution to A*x = 0. */
 
-                                        QQ.O<double>(n, 0, x);
+                                        ArrayKernels.O<double>(n, 0, x);
                                         i = n;
                                         x[j] = 1;
                                         scale = 0;
@@ -960,7 +960,7 @@ namespace Extreme
                     source = a.Column(j);
                     // In the upper part, column j holds at most j+1 rows, cut off at m for wide
                     // matrices.
-                    QQ.O<double>(Math.Min(j + 1, m), source, target);
+                    ArrayKernels.O<double>(Math.Min(j + 1, m), source, target);
                 }
             }
             else
@@ -977,7 +977,7 @@ namespace Extreme
                         source = a.Column(j);
                         // In the lower part, column j copies rows j..m-1. If n > m, later columns
                         // get a count of m - j that is zero or negative.
-                        QQ.O<double>(m - j, source.From(j), target.From(j));
+                        ArrayKernels.O<double>(m - j, source.From(j), target.From(j));
                     }
 
                 }
@@ -990,7 +990,7 @@ namespace Extreme
                     {
                         target = b.Column(j);
                         source = a.Column(j);
-                        QQ.O<double>(m, source, target);
+                        ArrayKernels.O<double>(m, source, target);
                     }
                 }
             }

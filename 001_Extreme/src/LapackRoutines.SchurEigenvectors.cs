@@ -229,7 +229,7 @@ namespace Extreme
 					maxIndex = lapack.AbsoluteMaxIndex(ki + 1, (Extreme.Collections.ArraySlice<double>)vr.Column(col));
 					remax = 1d / System.Math.Abs(vr[maxIndex, col]);
 					lapack.MultiplyInPlace(ki + 1, remax, (Extreme.Collections.ArraySlice<double>)vr.Column(col));
-					QQ.O<double>(n - ki - 1, 0d, vr.ColumnFrom(ki + 1, col));
+					ArrayKernels.O<double>(n - ki - 1, 0d, vr.ColumnFrom(ki + 1, col));
 				  }
 				  else {
 					// Back-transforms with the supplied matrix in vr: the first ki columns are
@@ -467,7 +467,7 @@ namespace Extreme
 					lapack.MultiplyInPlace(n - ki, remax, (Extreme.Collections.ArraySlice<double>)vl.ColumnFrom(ki,
 					  col));
 					// Entries above ki are zero for a left vector of a quasi-triangular matrix.
-					QQ.O<double>(ki, 0d, vl.Column(col));
+					ArrayKernels.O<double>(ki, 0d, vl.Column(col));
 				  }
 				  else {
 					if (ki + 1 < n) lapack.MultiplyAndAddInPlace(Extreme.Mathematics.TransposeOperation.None, n, n

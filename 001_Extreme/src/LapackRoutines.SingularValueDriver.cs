@@ -249,7 +249,7 @@ namespace Extreme
                 for (J = 0; J < N; J++)
                 {
                     COLUMN = A.Column(J);
-                    QQ.O<double>(M - K, 0.0, COLUMN.From(K));
+                    ArrayKernels.O<double>(M - K, 0.0, COLUMN.From(K));
                     if ((J + 1 > K) && (J < M))
                         A[J, J] = 1.0;
                 }
@@ -272,7 +272,7 @@ namespace Extreme
                 A[I, I] = (1.0 - TAU[I]);
 
                 // Set A(i,1:i-1) to zero
-                QQ.O<double>(I, 0.0, ROW);
+                ArrayKernels.O<double>(I, 0.0, ROW);
             }
         }
 
@@ -370,7 +370,7 @@ namespace Extreme
                 for (J = 0; J < KK; J++)
                 {
                     COLUMN = A.Column(J);
-                    QQ.O<double>(M - KK, 0.0, COLUMN.From(KK));
+                    ArrayKernels.O<double>(M - KK, 0.0, COLUMN.From(KK));
                 }
             }
             else
@@ -405,7 +405,7 @@ namespace Extreme
                     for (J = 0; J < I; J++)
                     {
                         COLUMN = A.Column(J);
-                        QQ.O<double>(IB, 0.0, COLUMN.From(I));
+                        ArrayKernels.O<double>(IB, 0.0, COLUMN.From(I));
                     }
                 }
             }

@@ -868,8 +868,8 @@ namespace Extreme
             }
             // Column types: 1 means nonzero only in the top half, 2 mixed, 3 only in the bottom
             // half, 4 deflated. The halves start as types 1 and 3.
-            QQ.O<int>(n1, 1, columnType);
-            QQ.O<int>(n - secondStart, 3, columnType.From(secondStart));
+            ArrayKernels.O<int>(n1, 1, columnType);
+            ArrayKernels.O<int>(n - secondStart, 3, columnType.From(secondStart));
             eigenCount = 0;
             k2 = n;
             bool allDeflated = false;
@@ -958,7 +958,7 @@ namespace Extreme
             lambda[eigenCount - 1] = d[pj];
             weights[eigenCount - 1] = z[pj];
             indexP[eigenCount - 1] = pj + 1;
-            QQ.O<int>(4, 0, columnTotals);
+            ArrayKernels.O<int>(4, 0, columnTotals);
             for (j = 0; j < n; ++j) {
                 type = columnType[j] - 1;
                 columnTotals[type] = columnTotals[type] + 1;
@@ -1024,7 +1024,7 @@ namespace Extreme
                 Extreme.Mathematics.CoreImplementations.LinearAlgebra.Copy(n - eigenCount, z.From(eigenCount), d.From(eigenCount));
             }
             // Saves the four type counts into columnType for later stages.
-            QQ.O<int>(4, columnTotals, columnType);
+            ArrayKernels.O<int>(4, columnTotals, columnType);
         }
 
         public static void O(int icompq, int n, int qsiz, int tlvls, int curlvl, int curpbm, Array1D<double> d, Array2D<double> q, Array1D<int> indxq, double rho,

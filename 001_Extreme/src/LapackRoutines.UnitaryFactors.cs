@@ -134,7 +134,7 @@ namespace Extreme
                 {
                     // The trailing columns are built by the unblocked call below from row kk down,
                     // so their upper kk rows must be zero first.
-                    QQ.O<DoubleComplex>(kk, DoubleComplex.Zero, a.Column(j));
+                    ArrayKernels.O<DoubleComplex>(kk, DoubleComplex.Zero, a.Column(j));
                 }
             }
             else
@@ -177,7 +177,7 @@ namespace Extreme
                     {
                         // The first i rows of the block's columns belong to Q's identity part
                         // above the diagonal block and must be zero.
-                        QQ.O<DoubleComplex>(i, DoubleComplex.Zero, a.Column(j));
+                        ArrayKernels.O<DoubleComplex>(i, DoubleComplex.Zero, a.Column(j));
                     }
                 }
             }
@@ -275,18 +275,18 @@ namespace Extreme
                 column = a.Column(j);
                 // Rows above j of the shifted column are cleared so that the column matches the
                 // identity outside the reduced block.
-                QQ.O<DoubleComplex>(j, DoubleComplex.Zero, column);
+                ArrayKernels.O<DoubleComplex>(j, DoubleComplex.Zero, column);
                 // The reflector stored below the subdiagonal of column j-1 becomes the part below
                 // the diagonal of column j.
-                QQ.O<DoubleComplex>(ihi - j - 1, a.ColumnFrom(j + 1, j - 1), column.From(j + 1));
-                QQ.O<DoubleComplex>(n - ihi, DoubleComplex.Zero, column.From(ihi));
+                ArrayKernels.O<DoubleComplex>(ihi - j - 1, a.ColumnFrom(j + 1, j - 1), column.From(j + 1));
+                ArrayKernels.O<DoubleComplex>(n - ihi, DoubleComplex.Zero, column.From(ihi));
             }
 
             // The leading ilo columns become unit columns, because Q acts as the identity there.
             for (j = 0; j <= ilo - 1; j++)
             {
                 column = a.Column(j);
-                QQ.O<DoubleComplex>(n, DoubleComplex.Zero, column);
+                ArrayKernels.O<DoubleComplex>(n, DoubleComplex.Zero, column);
                 a[j, j] = DoubleComplex.One;
             }
 
@@ -294,7 +294,7 @@ namespace Extreme
             for (j = ihi; j <= n - 1; j++)
             {
                 column = a.Column(j);
-                QQ.O<DoubleComplex>(n, DoubleComplex.Zero, column);
+                ArrayKernels.O<DoubleComplex>(n, DoubleComplex.Zero, column);
                 a[j, j] = DoubleComplex.One;
             }
 
@@ -371,7 +371,7 @@ namespace Extreme
                 // Initialise rows k+1:m to rows of the unit matrix
                 for (j = 0; j <= n - 1; j++)
                 {
-                    QQ.O<DoubleComplex>(m - k, DoubleComplex.Zero, a.Column(j).From(k));
+                    ArrayKernels.O<DoubleComplex>(m - k, DoubleComplex.Zero, a.Column(j).From(k));
                     if ((j >= k) & (j < m))
                     {
                         a[j, j] = DoubleComplex.One;
@@ -409,7 +409,7 @@ namespace Extreme
                 a[i, i] = DoubleComplexOperations.Subtract(DoubleComplex.One, DoubleComplex.Conjugate(tau[i]));
 
                 // Set A(i,1:i-1) to zero
-                QQ.O<DoubleComplex>(i, DoubleComplex.Zero, row);
+                ArrayKernels.O<DoubleComplex>(i, DoubleComplex.Zero, row);
             }
         }
 
@@ -529,7 +529,7 @@ namespace Extreme
                 {
                     // The lower-left part is cleared because the unblocked call builds rows from
                     // kk on only in columns from kk on.
-                    QQ.O<DoubleComplex>(m - kk, DoubleComplex.Zero, a.Column(j).From(kk));
+                    ArrayKernels.O<DoubleComplex>(m - kk, DoubleComplex.Zero, a.Column(j).From(kk));
                 }
             }
             else
@@ -569,7 +569,7 @@ namespace Extreme
                     {
                         // The columns to the left of the block within rows i..i+ib-1 are zero in
                         // Q.
-                        QQ.O<DoubleComplex>(ib, DoubleComplex.Zero, a.Column(j).From(i));
+                        ArrayKernels.O<DoubleComplex>(ib, DoubleComplex.Zero, a.Column(j).From(i));
                     }
                 }
             }
@@ -716,7 +716,7 @@ namespace Extreme
                         // Row 0 of each shifted column must be zero, because Q has the unit matrix
                         // in its first row and column.
                         a[0, j] = DoubleComplex.Zero;
-                        QQ.O<DoubleComplex>(m - j - 1, a.ColumnFrom(j + 1, j - 1), a.Column(j).From(j + 1));
+                        ArrayKernels.O<DoubleComplex>(m - j - 1, a.ColumnFrom(j + 1, j - 1), a.Column(j).From(j + 1));
                     }
 
                     // Set the first row and column of Q to those of the unit matrix.

@@ -29,7 +29,7 @@ namespace Extreme
                 // scaled by it in one call instead of taking a dot product per column. For
                 // example, v0 = 1 and tau = 2 give a factor of -1, which flips the sign of the
                 // row.
-                if (rows == 1) { tv0 = 1 - tau * vector[0] * vector[0]; QQ.O(columns, tv0, matrix.Row(0)); }
+                if (rows == 1) { tv0 = 1 - tau * vector[0] * vector[0]; ArrayKernels.O(columns, tv0, matrix.Row(0)); }
                 else if (rows == 2)
                 {
                     // Each tau * v[i] is computed once before the loop, so each update inside it
@@ -161,7 +161,7 @@ namespace Extreme
             {
                 // For the Right side the order is the number of columns; a single column is scaled
                 // by 1 - tau * v0 * v0 in the same way as the single row on the Left side.
-                if (columns == 1) { tv0 = 1 - tau * vector[0] * vector[0]; QQ.O(rows, tv0, matrix.Column(0)); }
+                if (columns == 1) { tv0 = 1 - tau * vector[0] * vector[0]; ArrayKernels.O(rows, tv0, matrix.Column(0)); }
                 else if (columns == 2)
                 {
                     // On the Right side the loop runs over the rows, and each row is updated as a

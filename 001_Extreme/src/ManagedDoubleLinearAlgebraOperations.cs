@@ -38,12 +38,12 @@ namespace Extreme
 		{
 			if (x.Stride == 1)
 			{				
-					QQ.O(n, alpha, x.AsArray1D());
+					ArrayKernels.O(n, alpha, x.AsArray1D());
 			
 			}
 			else
 			{
-				QQ.O(n, alpha, x);
+				ArrayKernels.O(n, alpha, x);
 			}
 		}
 
@@ -65,22 +65,22 @@ namespace Extreme
 					Array1D<double> yArray = y.AsArray1D();
 					if (alpha == 1)
 					{
-						QQ.Z(n, yArray, xArray);
+						ArrayKernels.Z(n, yArray, xArray);
 					}
 					else
 					{
-						QQ.O(n, yArray, alpha, xArray);
+						ArrayKernels.O(n, yArray, alpha, xArray);
 					}
 				}
 				else
 				{
 					if (alpha == 1)
 					{
-						QQ.dpa(n, y, xArray);
+						ArrayKernels.dpa(n, y, xArray);
 					}
 					else
 					{
-						QQ.O(n, y, alpha, xArray);
+						ArrayKernels.O(n, y, alpha, xArray);
 					}
 				}
 			}
@@ -91,22 +91,22 @@ namespace Extreme
 					Array1D<double> yArray = y.AsArray1D();
 					if (alpha == 1)
 					{
-						QQ.dpb(n, yArray, x);
+						ArrayKernels.dpb(n, yArray, x);
 					}
 					else
 					{
-						QQ.V(n, yArray, alpha, x);
+						ArrayKernels.V(n, yArray, alpha, x);
 					}
 				}
 				else
 				{
 					if (alpha == 1)
 					{
-						QQ.AB(n, y, x);
+						ArrayKernels.AB(n, y, x);
 					}
 					else
 					{
-						QQ.V(n, y, alpha, x);
+						ArrayKernels.V(n, y, alpha, x);
 					}
 				}
 			}
@@ -125,11 +125,11 @@ namespace Extreme
 				if (y.Stride == 1)
 				{
 					Array1D<double> yArray = y.AsArray1D();
-					return QQ.O(n, xArray, yArray);
+					return ArrayKernels.O(n, xArray, yArray);
 				}
 				else
 				{
-					return QQ.O(n, y, xArray);
+					return ArrayKernels.O(n, y, xArray);
 				}
 			}
 			else
@@ -137,11 +137,11 @@ namespace Extreme
 				if (y.Stride == 1)
 				{
 					Array1D<double> yArray = y.AsArray1D();
-					return QQ.O(n, x, yArray);
+					return ArrayKernels.O(n, x, yArray);
 				}
 				else
 				{
-					return QQ.V(n, x, y);
+					return ArrayKernels.V(n, x, y);
 				}
 			}
 		}
@@ -207,11 +207,11 @@ namespace Extreme
 				if (y.Stride == 1)
 				{
 					Array1D<double> yArray = y.AsArray1D();
-					QQ.O<double>(n, xArray, yArray);
+					ArrayKernels.O<double>(n, xArray, yArray);
 				}
 				else
 				{
-					QQ.V<double>(n, xArray, y);
+					ArrayKernels.V<double>(n, xArray, y);
 				}
 			}
 			else
@@ -219,11 +219,11 @@ namespace Extreme
 				if (y.Stride == 1)
 				{
 					Array1D<double> yArray = y.AsArray1D();
-					QQ.O<double>(n, x, yArray);
+					ArrayKernels.O<double>(n, x, yArray);
 				}
 				else
 				{
-					QQ.V<double>(n, x, y);
+					ArrayKernels.V<double>(n, x, y);
 				}
 			}
 		}
@@ -736,7 +736,7 @@ namespace Extreme
 			if (transA == TransposeOperation.None || transA == TransposeOperation.Conjugate)
 			{
 				if (alpha == 0)
-					QQ.O(m, beta, y);
+					ArrayKernels.O(m, beta, y);
 				else if (alpha == 1)
 				{
 					DG.MultiplyAndAddInPlace(m, n, a, x, beta, y);
@@ -749,7 +749,7 @@ namespace Extreme
 			else
 			{
 				if (alpha == 0)
-					QQ.O(n, beta, y);
+					ArrayKernels.O(n, beta, y);
 				else if (alpha == 1)
 				{
 					DG.TransposeMultiplyAndAddInPlace(m, n, a, x, beta, y);
@@ -818,7 +818,7 @@ namespace Extreme
 				for (int i = 0; i < N; ++i)
 				{
 					Array1D<double> aArray = a.Column(i);
-					QQ.O(i, xArray, xArray[i], aArray);
+					ArrayKernels.O(i, xArray, xArray[i], aArray);
 					xArray[i] = xArray[i] * aArray[i];
 				}
 			}
@@ -827,7 +827,7 @@ namespace Extreme
 				for (int i = 0; i < N; ++i)
 				{
 					Array1D<double> aArray = a.Column(i);
-					QQ.O(i, x, x[i], aArray);
+					ArrayKernels.O(i, x, x[i], aArray);
 					x[i] = x[i] * aArray[i];
 				}
 			}
@@ -844,12 +844,12 @@ namespace Extreme
 			{
 				Array1D<double> xArray = new Array1D<double>(x.Values, x.Offset);
 				for (int i = 1; i < N; ++i)
-					QQ.O(i, xArray, xArray[i], a.Column(i));
+					ArrayKernels.O(i, xArray, xArray[i], a.Column(i));
 			}
 			else
 			{
 				for (int i = 1; i < N; ++i)
-					QQ.O(i, x, x[i], a.Column(i));
+					ArrayKernels.O(i, x, x[i], a.Column(i));
 			}
 		}
 
@@ -864,12 +864,12 @@ namespace Extreme
 			{
 				Array1D<double> xArray = new Array1D<double>(x.Values, x.Offset);
 				for (int i = 1; i <= N; ++i)
-					xArray[N-i] = QQ.O(N - i + 1, xArray, a.Column(N-i));
+					xArray[N-i] = ArrayKernels.O(N - i + 1, xArray, a.Column(N-i));
 			}
 			else
 			{
 				for (int i = 1; i <= N; ++i) 
-					x[N-i] = QQ.O(N - i + 1, x, a.Column(N-i));
+					x[N-i] = ArrayKernels.O(N - i + 1, x, a.Column(N-i));
 			}
 		}
 
@@ -884,11 +884,11 @@ namespace Extreme
 			{
 				Array1D<double> xArray = new Array1D<double>(x.Values, x.Offset);
                 for (int i = 1; i < N; ++i)
-                    xArray[N - i] = xArray[N - i] + QQ.O(N - i, xArray, a.Column(N - i));
+                    xArray[N - i] = xArray[N - i] + ArrayKernels.O(N - i, xArray, a.Column(N - i));
 			}
 			else
 			{
-				for (int i = 1; i < N; ++i) x[N-i] = x[N-i] + QQ.O(N - i, x, a.Column(N-i));
+				for (int i = 1; i < N; ++i) x[N-i] = x[N-i] + ArrayKernels.O(N - i, x, a.Column(N-i));
 			}
 		}
 
@@ -906,7 +906,7 @@ namespace Extreme
 				{
 					int c = (N-i);
 					Array1D<double> b = a.Column(c);
-					QQ.O(i-1, xArray.From(c+1), xArray[c], b.From(c+1));
+					ArrayKernels.O(i-1, xArray.From(c+1), xArray[c], b.From(c+1));
 					xArray[c] = xArray[c] * b[c];
 				}
 			}
@@ -916,7 +916,7 @@ namespace Extreme
 				{
 					int c = (N-i);
 					Array1D<double> b = a.Column(c);
-					QQ.O(i-1, x.From(c+1), x[c], b.From(c+1));
+					ArrayKernels.O(i-1, x.From(c+1), x[c], b.From(c+1));
 					x[c] = x[c] * b[c];
 				}
 			}
@@ -931,7 +931,7 @@ namespace Extreme
 				{
 					int c = (N-i);
 					Array1D<double> b = a.Column(c);
-					QQ.O(i-1, xArray.From(c+1), xArray[c], b.From(c+1));
+					ArrayKernels.O(i-1, xArray.From(c+1), xArray[c], b.From(c+1));
 				}
 			}
 			else
@@ -940,7 +940,7 @@ namespace Extreme
 				{
 					int c = (N-i);
 					Array1D<double> b = a.Column(c);
-					QQ.O(i-1, x.From(c+1), x[c], b.From(c+1));
+					ArrayKernels.O(i-1, x.From(c+1), x[c], b.From(c+1));
 				}
 			}
 		}
@@ -955,11 +955,11 @@ namespace Extreme
 			if (x.Stride == 1)
 			{
 				Array1D<double> xArray = new Array1D<double>(x.Values, x.Offset);
-				for (int i = 0; i < N; ++i) xArray[i] = QQ.O(N - i, xArray.From(i), a.ColumnFrom(i, i));
+				for (int i = 0; i < N; ++i) xArray[i] = ArrayKernels.O(N - i, xArray.From(i), a.ColumnFrom(i, i));
 			}
 			else
 			{
-				for (int i = 0; i < N; ++i) x[i] = QQ.O(N - i, x.From(i), a.ColumnFrom(i, i));
+				for (int i = 0; i < N; ++i) x[i] = ArrayKernels.O(N - i, x.From(i), a.ColumnFrom(i, i));
 			}
 		}
 
@@ -975,13 +975,13 @@ namespace Extreme
 				Array1D<double> xArray = new Array1D<double>(x.Values, x.Offset);
 				for (int i = 0; i < N - 1; ++i)
 				{
-					xArray[i] = xArray[i] + QQ.O(N - i - 1, xArray.From((i+1)), a.ColumnFrom((i + 1), i));
+					xArray[i] = xArray[i] + ArrayKernels.O(N - i - 1, xArray.From((i+1)), a.ColumnFrom((i + 1), i));
 				}
 			}
 			else
 			{
 				for (int i = 0; i < N - 1; ++i) 
-					x[i] = x[i] + QQ.O(N - i - 1, x.From(i + 1), a.ColumnFrom(i + 1, i));
+					x[i] = x[i] + ArrayKernels.O(N - i - 1, x.From(i + 1), a.ColumnFrom(i + 1, i));
 			}
 		}
 
@@ -1040,7 +1040,7 @@ namespace Extreme
 				Array1D<double> aArray = a.Column(k);
 				double w;
 				x[k] = w = x[k] / aArray[k];
-				QQ.O(k, x, -w, aArray);
+				ArrayKernels.O(k, x, -w, aArray);
 			}
 			x[0] /= a[0, 0]; 
 		}
@@ -1048,7 +1048,7 @@ namespace Extreme
 		private static void UpperUnitSolve(int N, Array2D<double> a, ArraySlice<double> x)
 		{
 			
-			for (int k = N-1; k > 0; --k) QQ.O(k, x, -x[k], a.Column(k));
+			for (int k = N-1; k > 0; --k) ArrayKernels.O(k, x, -x[k], a.Column(k));
 		}
 
 		/// <summary>
@@ -1062,14 +1062,14 @@ namespace Extreme
 				Array1D<double> aArray = a.Column(k);
 				double w;
 				x[k] = w = x[k] / aArray[k];
-				QQ.O(N - (k + 1), x.From(k + 1), -w, aArray.From(k + 1));
+				ArrayKernels.O(N - (k + 1), x.From(k + 1), -w, aArray.From(k + 1));
 			}
 		}
 
 		private static void LowerUnitSolve(int N, Array2D<double> a, ArraySlice<double> x)
 		{
 			
-			for (int k = 0; k < N; ++k) QQ.O(N - (k + 1), x.From(k + 1), -x[k], a.ColumnFrom(k + 1, k));
+			for (int k = 0; k < N; ++k) ArrayKernels.O(N - (k + 1), x.From(k + 1), -x[k], a.ColumnFrom(k + 1, k));
 		}
 
 		/// <summary>
@@ -1082,7 +1082,7 @@ namespace Extreme
 			for (int k = 0; k < N; ++k)
 			{
 				Array1D<double> aArray = a.Column(k);
-				x[k] = (x[k] - QQ.V(k, aArray, x)) / aArray[k];
+				x[k] = (x[k] - ArrayKernels.V(k, aArray, x)) / aArray[k];
 
 			}
 		}
@@ -1090,7 +1090,7 @@ namespace Extreme
 		private static void UpperTransposeUnitSolve(int N, Array2D<double> a, ArraySlice<double> x)
 		{
 			
-			for (int k = 0; k < N; ++k) x[k] = x[k] - QQ.V(k, a.Column(k), x);
+			for (int k = 0; k < N; ++k) x[k] = x[k] - ArrayKernels.V(k, a.Column(k), x);
 		}
 
 		/// <summary>
@@ -1103,7 +1103,7 @@ namespace Extreme
 			for (int k = N - 2; k >= 0; --k)
 			{
 				Array1D<double> aArray = a.Column(k);
-				x[k] = (x[k] - QQ.V(N - k - 1, aArray.From(k + 1), x.From(k + 1))) / aArray[k];
+				x[k] = (x[k] - ArrayKernels.V(N - k - 1, aArray.From(k + 1), x.From(k + 1))) / aArray[k];
 			}
 		}
 
@@ -1113,7 +1113,7 @@ namespace Extreme
 			for (int k = N - 2; k >= 0; --k)
 			{
                 Array1D<double> aArray = a.ColumnFrom(k+1, k);
-                x[k] = x[k] - QQ.V(N - k - 1, aArray, x.From(k + 1));
+                x[k] = x[k] - ArrayKernels.V(N - k - 1, aArray, x.From(k + 1));
 			}
 		}
 
@@ -1132,7 +1132,7 @@ namespace Extreme
 				{
 					double temp1 = alpha * x[j];
 					Array1D<double> aArray = a.Column(j);
-					double temp2 = QQ.O(j, y, temp1, aArray, x);
+					double temp2 = ArrayKernels.O(j, y, temp1, aArray, x);
 					y[j] = y[j] + (temp1 * aArray[j] + alpha * temp2);
 				}
 			}
@@ -1142,7 +1142,7 @@ namespace Extreme
 				{
 					Array1D<double> aArray = a.Column(j);
 					double temp1 = alpha * x[j];
-					double temp2 = QQ.O(n - j - 1, y.From(j + 1), temp1, aArray.From(j + 1), x.From(j + 1));
+					double temp2 = ArrayKernels.O(n - j - 1, y.From(j + 1), temp1, aArray.From(j + 1), x.From(j + 1));
 					y[j] = y[j] + (temp1 * aArray[j] + alpha * temp2);
 				}
 			}
@@ -1160,14 +1160,14 @@ namespace Extreme
 				Array1D<double> xArray = x.AsArray1D();
 				for (int j = 0; j < n; ++j)
 				{
-					if (y[j] != 0) QQ.O(m, a.Column(j), (alpha * y[j]), xArray);
+					if (y[j] != 0) ArrayKernels.O(m, a.Column(j), (alpha * y[j]), xArray);
 				}
 			}
 			else
 			{
 				for (int j = 0; j < n; ++j)
 				{
-					if (y[j] != 0) QQ.V(m, a.Column(j), alpha * y[j], x);
+					if (y[j] != 0) ArrayKernels.V(m, a.Column(j), alpha * y[j], x);
 				}
 			}
 		}
@@ -1181,12 +1181,12 @@ namespace Extreme
 			if (storageTriangle == MatrixTriangle.Upper)
 			{
 				for (int j = 0; j < n; ++j)
-					QQ.V((j + 1), a.Column(j), (alpha * x[j]), x);
+					ArrayKernels.V((j + 1), a.Column(j), (alpha * x[j]), x);
 			}
 			else
 			{
 				for (int j = 0; j < n; ++j)
-					QQ.V((n - j), a.ColumnFrom(j, j), alpha * x[j], x.From(j));
+					ArrayKernels.V((n - j), a.ColumnFrom(j, j), alpha * x[j], x.From(j));
 			}
 		}
 
@@ -1201,8 +1201,8 @@ namespace Extreme
 				for (int j = 0; j < n; ++j)
 				{
 					Array1D<double> aArray = a.Column(j);
-					QQ.V((j + 1), aArray, alpha * y[j], x);
-					QQ.V((j + 1), aArray, alpha * x[j], y);
+					ArrayKernels.V((j + 1), aArray, alpha * y[j], x);
+					ArrayKernels.V((j + 1), aArray, alpha * x[j], y);
 				}
 			}
 			else
@@ -1212,8 +1212,8 @@ namespace Extreme
 					Array1D<double> aArray = a.ColumnFrom(j, j);
 					double q = alpha * y[j];
 					double r = alpha * x[j];
-					QQ.V((n - j), aArray, q, x.From(j));
-					QQ.V((n - j), aArray, r, y.From(j));
+					ArrayKernels.V((n - j), aArray, q, x.From(j));
+					ArrayKernels.V((n - j), aArray, r, y.From(j));
 				}
 			}
 		}
@@ -1232,7 +1232,7 @@ namespace Extreme
 				int yLength = n;
 				if (noTrans)
 					yLength = m;
-				QQ.O(yLength, beta, y);
+				ArrayKernels.O(yLength, beta, y);
 			}
 			else
 			{
@@ -1240,22 +1240,22 @@ namespace Extreme
 				{
 					// y is scaled by beta over its own length first (m without transpose, n with
 					// it), and column contributions are added afterwards.
-					QQ.O(m, beta, y);
+					ArrayKernels.O(m, beta, y);
 					for (int j = 0; j < n; ++j)
 					{
 						int l = Math.Max(0, j - ku);
 						int u = Math.Min(m, j + 1 + kl);
-						QQ.O(u - l, y.From(l), alpha * x[j], a.ColumnFrom(ku - j + l, j));
+						ArrayKernels.O(u - l, y.From(l), alpha * x[j], a.ColumnFrom(ku - j + l, j));
 					}
 				}
 				else
 				{
-					QQ.O(n, beta, y);
+					ArrayKernels.O(n, beta, y);
 					for (int j = 0; j < n; ++j)
 					{
 						int l = Math.Max(0, j - ku);
 						int u = Math.Min(m, j + 1 + kl);
-						y[j] = y[j] + alpha * QQ.V(u - l, a.ColumnFrom(ku - j + l, j), x.From(l));
+						y[j] = y[j] + alpha * ArrayKernels.V(u - l, a.ColumnFrom(ku - j + l, j), x.From(l));
 
 					}
 				}
@@ -1282,7 +1282,7 @@ namespace Extreme
 					int l = Math.Max(0, j - k);
 					// For j == 0 there are no entries above the diagonal, so the call is skipped
 					// and temp2 is 0.
-					double temp2 = j == 0 ? 0 : QQ.O(j - l, y.From(l), temp1, a.ColumnFrom(i + l, j), x.From(l));
+					double temp2 = j == 0 ? 0 : ArrayKernels.O(j - l, y.From(l), temp1, a.ColumnFrom(i + l, j), x.From(l));
 					y[j] = y[j] + (temp1 * a[k, j] + alpha * temp2);
 				}
 			}
@@ -1296,7 +1296,7 @@ namespace Extreme
 					// The count of stored entries below the diagonal in column j is clipped at the
 					// matrix end. Example: n = 5, k = 2, j = 3 gives min(5, 6) - 4 = 1.
 					int cnt = (Math.Min(n, j + k + 1) - (j + 1));
-					double temp2 =  cnt == 0 ? 0 : QQ.O(cnt, y.From(j + 1), temp1, a.ColumnFrom(i + j + 1, j), x.From(j + 1));
+					double temp2 =  cnt == 0 ? 0 : ArrayKernels.O(cnt, y.From(j + 1), temp1, a.ColumnFrom(i + j + 1, j), x.From(j + 1));
 					y[j] = y[j] + alpha * temp2;
 				}
 			}
@@ -1361,7 +1361,7 @@ namespace Extreme
 					Array1D<double> b = a.Column(i);
 					int index = Math.Max(0, i - K);
 					int j = (i);
-					QQ.O(j - index, xArray.From(index), xArray[i], b.From(K + index - i));
+					ArrayKernels.O(j - index, xArray.From(index), xArray[i], b.From(K + index - i));
 					xArray[i] = xArray[i]*(b[K]);
 				}
 			}
@@ -1373,7 +1373,7 @@ namespace Extreme
 					Array1D<double> b = a.Column(i);
 					int index = Math.Max(0, i - K);
 					int j = (i);
-					QQ.O(j - index, x.From(index), x[i], b.From(K + index - i));
+					ArrayKernels.O(j - index, x.From(index), x[i], b.From(K + index - i));
 					x[i] = x[i] * b[K];
 				}
 			}
@@ -1389,7 +1389,7 @@ namespace Extreme
 				{
 					int index = Math.Max(0, i - K);
 					int j = (i);
-					QQ.O(j - index, xArray.From(index), xArray[i], a.ColumnFrom(K + index - i, i));
+					ArrayKernels.O(j - index, xArray.From(index), xArray[i], a.ColumnFrom(K + index - i, i));
 				}
 			}
 			else
@@ -1398,7 +1398,7 @@ namespace Extreme
 				{
 					int index = Math.Max(0, i - K);
 					int j = (i);
-					QQ.O(j - index, x.From(index), x[i], a.ColumnFrom(K + index - i, i));
+					ArrayKernels.O(j - index, x.From(index), x[i], a.ColumnFrom(K + index - i, i));
 				}
 			}
 		}
@@ -1417,7 +1417,7 @@ namespace Extreme
 				{
 					int index = Math.Max(0, (i) - K);
 					int cnt = (i + 1);
-					xArray[i] = QQ.O(cnt - index, xArray.From(index), a.ColumnFrom(K+ index - i, i));
+					xArray[i] = ArrayKernels.O(cnt - index, xArray.From(index), a.ColumnFrom(K+ index - i, i));
 				}
 			}
 			else
@@ -1426,7 +1426,7 @@ namespace Extreme
 				{
 					int index = Math.Max(0, (i) - K);
 					int cnt = (i + 1);
-					x[ i] = QQ.O(cnt - index, x.From(index), a.ColumnFrom(K + index - i, i));
+					x[ i] = ArrayKernels.O(cnt - index, x.From(index), a.ColumnFrom(K + index - i, i));
 				}
 			}
 		}
@@ -1441,7 +1441,7 @@ namespace Extreme
 				{
 					int index = Math.Max(0, (i) - K);
 					int cnt = (i);
-                    xArray[i] = xArray[i] + QQ.O(cnt - index, xArray.From(index), a.ColumnFrom(K + index - i, i));
+                    xArray[i] = xArray[i] + ArrayKernels.O(cnt - index, xArray.From(index), a.ColumnFrom(K + index - i, i));
 				}
 			}
 			else
@@ -1450,7 +1450,7 @@ namespace Extreme
 				{
 					int index = Math.Max(0, (i) - K);
 					int cnt = (i);
-					x[i] = x[i] + QQ.O(cnt - index, x.From(index), a.ColumnFrom(K + index - i, i));
+					x[i] = x[i] + ArrayKernels.O(cnt - index, x.From(index), a.ColumnFrom(K + index - i, i));
 				}
 			}
 		}
@@ -1470,7 +1470,7 @@ namespace Extreme
 					int j = N-i;
 					Array1D<double> b = a.ColumnFrom(1, j);
 					int cnt = Math.Min(i-1, K);
-					QQ.O(cnt, xArray.From(j+1), xArray[j], b);
+					ArrayKernels.O(cnt, xArray.From(j+1), xArray[j], b);
 					xArray[j] = xArray[j] * b[-1];
 				}
 			}
@@ -1481,7 +1481,7 @@ namespace Extreme
 					int j = N-i;
 					Array1D<double> b = a.ColumnFrom(1, j);
 					int cnt = Math.Min(i-1, K);
-					QQ.O(cnt, x.From(j+1), x[j], b);
+					ArrayKernels.O(cnt, x.From(j+1), x[j], b);
 					x[j] = x[j]*b[-1];
 				}
 			}
@@ -1497,7 +1497,7 @@ namespace Extreme
 					int j = N - i;
 					Array1D<double> b = a.ColumnFrom(1, j);
 					int cnt = Math.Min(i - 1, K);
-					QQ.O(cnt, xArray.From(j + 1), xArray[j], b);
+					ArrayKernels.O(cnt, xArray.From(j + 1), xArray[j], b);
 				}
 			}
 			else
@@ -1507,7 +1507,7 @@ namespace Extreme
 					int j = N - i;
 					Array1D<double> b = a.ColumnFrom(1, j);
 					int cnt = Math.Min(i - 1, K);
-					QQ.O(cnt, x.From(j + 1), x[j], b);
+					ArrayKernels.O(cnt, x.From(j + 1), x[j], b);
 				}
 			}
 		}
@@ -1526,7 +1526,7 @@ namespace Extreme
 				{
 					int l = (j);
                     int u = Math.Min(N, j+1+K);
-                    xArray[j] = QQ.O(u - l, xArray.From(l), a.ColumnFrom((l - j), j));
+                    xArray[j] = ArrayKernels.O(u - l, xArray.From(l), a.ColumnFrom((l - j), j));
 				}
 			}
 			else
@@ -1535,7 +1535,7 @@ namespace Extreme
 				{
 					int l = (j);
                     int u = Math.Min(N, j + 1 + K);
-                    x[j] = QQ.O(u - l, x.From(l), a.ColumnFrom((l - j), j));
+                    x[j] = ArrayKernels.O(u - l, x.From(l), a.ColumnFrom((l - j), j));
 				}
 			}
 		}
@@ -1550,7 +1550,7 @@ namespace Extreme
 				{
 					int l = j + 1;
                     int u = Math.Min(N, (j + 1) + K);
-                    xArray[j] = xArray[j] + QQ.O(u - l, xArray.From(l), a.ColumnFrom((l - j), j));
+                    xArray[j] = xArray[j] + ArrayKernels.O(u - l, xArray.From(l), a.ColumnFrom((l - j), j));
 				}
 			}
 			else
@@ -1559,7 +1559,7 @@ namespace Extreme
 				{
 					int l = j + 1;
 					int u = Math.Min(N, (j + 1) + K);
-					x[j] = x[j] + QQ.O(u - l, x.From(l), a.ColumnFrom((l - j), j));
+					x[j] = x[j] + ArrayKernels.O(u - l, x.From(l), a.ColumnFrom((l - j), j));
 				}
 			}
 		}
@@ -1619,7 +1619,7 @@ namespace Extreme
 				x[j] = x[j]/(b[K]);
                 int l = Math.Max(0, j-K);
                 int u = j;
-                QQ.O(u-l, x.From(l), -x[j], b.From((K + l - j)));
+                ArrayKernels.O(u-l, x.From(l), -x[j], b.From((K + l - j)));
 			}
 		}
 
@@ -1631,7 +1631,7 @@ namespace Extreme
 				Array1D<double> b = a.Column(j);
 				int l = Math.Max(0, j - K);
 				int u = j;
-				QQ.O(u-l, x.From(l), -x[j], b.From(K + l - j));
+				ArrayKernels.O(u-l, x.From(l), -x[j], b.From(K + l - j));
 			}
 		}
 
@@ -1647,7 +1647,7 @@ namespace Extreme
 				Array1D<double> b = a.Column(j);
 				int l = Math.Max(0, (j) - K);
                 int u = j;
-                x[j] = (x[j] - QQ.O(u - l, x.From(l), b.From(K + l - j)))/(b[K]);
+                x[j] = (x[j] - ArrayKernels.O(u - l, x.From(l), b.From(K + l - j)))/(b[K]);
 			}
 		}
 
@@ -1658,7 +1658,7 @@ namespace Extreme
 			{
 				int l = Math.Max(0, (j) - K);
                 int u = j;
-                x[j] = x[j] - QQ.O(u - l, x.From(l), a.ColumnFrom(K + l - j, j));
+                x[j] = x[j] - ArrayKernels.O(u - l, x.From(l), a.ColumnFrom(K + l - j, j));
 			}
 		}
 
@@ -1676,7 +1676,7 @@ namespace Extreme
 				x[j] = temp = x[j]/(b[0]);
                 int l = 1;
                 int u = Math.Min(N-j-1, K);
-                QQ.O(u, x.From(j+1), -temp, b.From(l));
+                ArrayKernels.O(u, x.From(j+1), -temp, b.From(l));
 			}
 		}
 
@@ -1688,7 +1688,7 @@ namespace Extreme
 				Array1D<double> b = a.Column(j);
                 int l = 1;
                 int u = Math.Min(N-j-1, K);
-                QQ.O(u, x.From(j+1), -x[j], b.From(l));
+                ArrayKernels.O(u, x.From(j+1), -x[j], b.From(l));
 			}
 		}
 
@@ -1704,7 +1704,7 @@ namespace Extreme
 				Array1D<double> b = a.Column(j);
                 int l = j + 1;
                 int u = Math.Min(N, j + 1 + K);
-                x[j] = (x[j] - QQ.O(u - l, x.From(l), b.From(1)))/(b[0]);
+                x[j] = (x[j] - ArrayKernels.O(u - l, x.From(l), b.From(1)))/(b[0]);
 			}
 		}
 
@@ -1716,7 +1716,7 @@ namespace Extreme
 				Array1D<double> b = a.Column(j);
                 int l = j + 1;
                 int u = Math.Min(N,j+1+K);
-                x[j] = x[j] - QQ.O(u - l, x.From(l), b.From(1));
+                x[j] = x[j] - ArrayKernels.O(u - l, x.From(l), b.From(1));
 			}
 		}
 
@@ -1731,18 +1731,18 @@ namespace Extreme
 			
 			if (N == a.LeadingDimension)
 			{
-				if (alpha == 0) QQ.O<double>(N * N0, 0.0, a.AsArray1D());
-				else QQ.O(N * N0, alpha, a.AsArray1D());
+				if (alpha == 0) ArrayKernels.O<double>(N * N0, 0.0, a.AsArray1D());
+				else ArrayKernels.O(N * N0, alpha, a.AsArray1D());
 			}
 			else
 			{
 				if (alpha == 0)
 				{
-					for (int i = 0; i < N0; i++) QQ.O<double>(N, 0.0, a.Column(i));
+					for (int i = 0; i < N0; i++) ArrayKernels.O<double>(N, 0.0, a.Column(i));
 				}
 				else if (alpha != 1)
 				{
-					for (int i = 0; i < N0; i++) QQ.O(N, alpha, a.Column(i));
+					for (int i = 0; i < N0; i++) ArrayKernels.O(N, alpha, a.Column(i));
 					
 				}
 			}
@@ -1759,22 +1759,22 @@ namespace Extreme
 			{
 				if (alpha == 0)
 				{
-					for (int i = 0; i < N0; i++) QQ.O<double>(i + 1, 0.0, a.Column(i));
+					for (int i = 0; i < N0; i++) ArrayKernels.O<double>(i + 1, 0.0, a.Column(i));
 				}
 				else if (alpha != 1)
 				{
-					for (int i = 0; i < N0; i++) QQ.O(i + 1, alpha, a.Column(i));
+					for (int i = 0; i < N0; i++) ArrayKernels.O(i + 1, alpha, a.Column(i));
 				}
 			}
 			else
 			{
 				if (alpha == 0)
 				{
-					for (int i = 0; i < N0; i++) QQ.O<double>(N0 - i, 0.0, a.ColumnFrom(i, i));
+					for (int i = 0; i < N0; i++) ArrayKernels.O<double>(N0 - i, 0.0, a.ColumnFrom(i, i));
 				}
 				else
 				{
-					for (int i = 0; i < N0; i++) QQ.O(N0 - i, alpha, a.ColumnFrom(i, i));
+					for (int i = 0; i < N0; i++) ArrayKernels.O(N0 - i, alpha, a.ColumnFrom(i, i));
 				}
 			}
 		}
@@ -1834,12 +1834,12 @@ namespace Extreme
 						Array1D<double> cColumn = c.Column(j);
 						// Each C column is scaled by beta before accumulation, because earlier i
 						// iterations add into entries above i.
-						QQ.O(m, beta, cColumn);
+						ArrayKernels.O(m, beta, cColumn);
 						for (int i = 0; i < m; ++i)
 						{
 							Array1D<double> aColumn = a.Column(i);
 							double temp1 = alpha * bColumn[i];
-							double temp2 = QQ.O(i, cColumn, temp1, aColumn, bColumn);
+							double temp2 = ArrayKernels.O(i, cColumn, temp1, aColumn, bColumn);
 							cColumn[i] = cColumn[i] + (temp1 * aColumn[i] + alpha * temp2);
 						}
 					}
@@ -1876,14 +1876,14 @@ namespace Extreme
 					for (int j = 0; j < n; ++j)
 					{
 						Array1D<double> cColumn = c.Column(j);
-						QQ.O(m, beta, cColumn);
+						ArrayKernels.O(m, beta, cColumn);
 						// Right side with upper storage: A[l,j] for l > j is read from its mirror
 						// A[j,l].
 						for (int l = 0; l < j; ++l)
-							QQ.O(m, cColumn, alpha * a[l, j], b.Column(l));
-						QQ.O(m, cColumn, alpha * a[j, j], b.Column(j));
+							ArrayKernels.O(m, cColumn, alpha * a[l, j], b.Column(l));
+						ArrayKernels.O(m, cColumn, alpha * a[j, j], b.Column(j));
 						for (int l = j + 1; l < n; ++l)
-							QQ.O(m, cColumn, alpha * a[j, l], b.Column(l));
+							ArrayKernels.O(m, cColumn, alpha * a[j, l], b.Column(l));
 					}
 				}
 				else
@@ -1891,14 +1891,14 @@ namespace Extreme
 					for (int j = 0; j < n; ++j)
 					{
 						Array1D<double> c0Column = c.Column(j);
-						QQ.O(m, beta, c0Column);
+						ArrayKernels.O(m, beta, c0Column);
 						ArraySlice<double> arow = a.Row(j);
 						for (int l = 0; l < j; ++l)
-							QQ.O(m, c0Column, alpha * arow[l], b.Column(l));
+							ArrayKernels.O(m, c0Column, alpha * arow[l], b.Column(l));
 						Array1D<double> aColummn = a.Column(j);
-						QQ.O(m, c0Column, alpha * aColummn[j], b.Column(j));
+						ArrayKernels.O(m, c0Column, alpha * aColummn[j], b.Column(j));
 						for (int l = j + 1; l < n; ++l)
-							QQ.O(m, c0Column, alpha * aColummn[l], b.Column(l));
+							ArrayKernels.O(m, c0Column, alpha * aColummn[l], b.Column(l));
 					}
 				}
 			}
@@ -1929,7 +1929,7 @@ namespace Extreme
 								{
 									Array1D<double> aColumn = a.Column(k);
 									double temp = alpha * bColumn[k];
-									QQ.O(k, bColumn, temp, aColumn);
+									ArrayKernels.O(k, bColumn, temp, aColumn);
 									bColumn[k] = temp * aColumn[k];
 								}
 							}
@@ -1943,7 +1943,7 @@ namespace Extreme
 								{
 									Array1D<double> aColumn = a.Column(k);
 									double temp = alpha * bColumn[k];
-									QQ.O(k, bColumn, temp, aColumn);
+									ArrayKernels.O(k, bColumn, temp, aColumn);
 									bColumn[k] = temp;
 								}
 							}
@@ -1959,7 +1959,7 @@ namespace Extreme
 								// Descending k: b[k] is rebuilt from b[0..k], and those entries
 								// are still original.
 								for (int k = m - 1; k >= 0; --k)
-									bColumn[k] = alpha * (bColumn[k] * a[k, k] + QQ.O(k, a.Column(k), bColumn));
+									bColumn[k] = alpha * (bColumn[k] * a[k, k] + ArrayKernels.O(k, a.Column(k), bColumn));
 							}
 						}
 						else
@@ -1968,7 +1968,7 @@ namespace Extreme
 							{
 								Array1D<double> bColumn = b.Column(j);
 								for (int k = m - 1; k >= 0; --k)
-									bColumn[k] = alpha * (bColumn[k] + QQ.O(k, a.Column(k), bColumn));
+									bColumn[k] = alpha * (bColumn[k] + ArrayKernels.O(k, a.Column(k), bColumn));
 							}
 						}
 					}
@@ -1987,7 +1987,7 @@ namespace Extreme
 									Array1D<double> aColumn = a.Column(k);
 									double temp = alpha * bColumn[k];
 									bColumn[k] = temp * aColumn[k];
-									QQ.O(m - (k + 1), bColumn.From(k + 1), temp, aColumn.From(k + 1));
+									ArrayKernels.O(m - (k + 1), bColumn.From(k + 1), temp, aColumn.From(k + 1));
 								}
 							}
 						}
@@ -2001,7 +2001,7 @@ namespace Extreme
 									Array1D<double> aColumn = a.Column(k);
 									double temp = alpha * bColumn[k];
 									bColumn[k] = temp;
-									QQ.O(m - (k + 1), bColumn.From(k + 1), temp, aColumn.From(k + 1));
+									ArrayKernels.O(m - (k + 1), bColumn.From(k + 1), temp, aColumn.From(k + 1));
 								}
 							}
 						}
@@ -2016,7 +2016,7 @@ namespace Extreme
 								for (int k = 0; k < m; ++k)
 								{
 									Array1D<double> aColumn = a.Column(k);
-									double temp = bColumn[k] * aColumn[k] + QQ.O(m - (k + 1), aColumn.From(k + 1), bColumn.From(k + 1));
+									double temp = bColumn[k] * aColumn[k] + ArrayKernels.O(m - (k + 1), aColumn.From(k + 1), bColumn.From(k + 1));
 									bColumn[k] = alpha * temp;
 								}
 							}
@@ -2029,7 +2029,7 @@ namespace Extreme
 								for (int k = 0; k < m; ++k)
 								{
 									Array1D<double> aColumn = a.Column(k);
-									double temp = bColumn[k] + QQ.O(m - (k + 1), aColumn.From(k + 1), bColumn.From(k + 1));
+									double temp = bColumn[k] + ArrayKernels.O(m - (k + 1), aColumn.From(k + 1), bColumn.From(k + 1));
 									bColumn[k] = alpha * temp;
 								}
 							}
@@ -2052,9 +2052,9 @@ namespace Extreme
 							{
 								Array1D<double> bColumn = b.Column(j);
 								Array1D<double> aColumn = a.Column(j);
-								QQ.O(m, alpha * aColumn[j], bColumn);
+								ArrayKernels.O(m, alpha * aColumn[j], bColumn);
 								for (int k = 0; k < j; ++k)
-									QQ.O(m, bColumn, alpha * aColumn[k], b.Column(k));
+									ArrayKernels.O(m, bColumn, alpha * aColumn[k], b.Column(k));
 							}
 						}
 						else
@@ -2063,9 +2063,9 @@ namespace Extreme
 							{
 								Array1D<double> bColumn = b.Column(j);
 								Array1D<double> aColumn = a.Column(j);
-								QQ.O(m, alpha, bColumn);
+								ArrayKernels.O(m, alpha, bColumn);
 								for (int k = 0; k < j; ++k)
-									QQ.O(m, bColumn, alpha * aColumn[k], b.Column(k));
+									ArrayKernels.O(m, bColumn, alpha * aColumn[k], b.Column(k));
 							}
 						}
 					}
@@ -2081,8 +2081,8 @@ namespace Extreme
 								Array1D<double> bColumn_i = b.Column(i);
 								Array1D<double> aColumn_i = a.Column(i);
 								for (int j = 0; j < i; j++)
-									QQ.O(m, b.Column(j), alpha * aColumn_i[j], bColumn_i);
-								QQ.O(m, alpha * aColumn_i[i], bColumn_i);
+									ArrayKernels.O(m, b.Column(j), alpha * aColumn_i[j], bColumn_i);
+								ArrayKernels.O(m, alpha * aColumn_i[i], bColumn_i);
 							}
 						}
 						else
@@ -2091,8 +2091,8 @@ namespace Extreme
 							{
 								Array1D<double> bColumn_i = b.Column(i);
 								Array1D<double> aColumn_i = a.Column(i);
-								for (int j = 0; j < i; j++) QQ.O(m, b.Column(j), alpha * aColumn_i[j], bColumn_i);
-								QQ.O(m, alpha, bColumn_i);
+								for (int j = 0; j < i; j++) ArrayKernels.O(m, b.Column(j), alpha * aColumn_i[j], bColumn_i);
+								ArrayKernels.O(m, alpha, bColumn_i);
 							}
 						}
 					}
@@ -2108,9 +2108,9 @@ namespace Extreme
 							{
 								Array1D<double> bColumn = b.Column(j);
 								Array1D<double> aColumn = a.Column(j);
-								QQ.O(m, alpha * aColumn[j], bColumn);
+								ArrayKernels.O(m, alpha * aColumn[j], bColumn);
 								for (int k = j + 1; k < n; ++k)
-									QQ.O(m, bColumn, alpha * aColumn[k], b.Column(k));
+									ArrayKernels.O(m, bColumn, alpha * aColumn[k], b.Column(k));
 							}
 						}
 						else
@@ -2119,9 +2119,9 @@ namespace Extreme
 							{
 								Array1D<double> bColumn = b.Column(j);
 								Array1D<double> aColumn = a.Column(j);
-								QQ.O(m, alpha, bColumn);
+								ArrayKernels.O(m, alpha, bColumn);
 								for (int k = j + 1; k < n; ++k)
-									QQ.O(m, bColumn, alpha * aColumn[k], b.Column(k));
+									ArrayKernels.O(m, bColumn, alpha * aColumn[k], b.Column(k));
 							}
 						}
 					}
@@ -2132,11 +2132,11 @@ namespace Extreme
 							Array1D<double> bColumn = b.Column(j);
 							Array1D<double> aColumn = a.Column(j);
 							for (int k = j + 1; k < n; ++k)
-								QQ.O(m, b.Column(k), alpha * aColumn[k], bColumn);
+								ArrayKernels.O(m, b.Column(k), alpha * aColumn[k], bColumn);
 							if (diag == MatrixDiagonal.NonUnitDiagonal)
-								QQ.O(m, alpha * aColumn[j], bColumn);
+								ArrayKernels.O(m, alpha * aColumn[j], bColumn);
 							else
-								QQ.O(m, alpha, bColumn);
+								ArrayKernels.O(m, alpha, bColumn);
 						}
 					}
 				}
@@ -2168,13 +2168,13 @@ namespace Extreme
 							Array1D<double> bColumn = b.Column(j);
 							// The right-hand side is scaled by alpha up front, and the column is
 							// then solved like the vector back substitution.
-							QQ.O(m, alpha, bColumn);
+							ArrayKernels.O(m, alpha, bColumn);
 							for (int k = m - 1; k >= 0; --k)
 							{
 								Array1D<double> aColumn = a.Column(k);
 								double temp;
 								bColumn[k] = temp = bColumn[k] / (aColumn[k]);
-								QQ.O(k, bColumn, -temp, aColumn);
+								ArrayKernels.O(k, bColumn, -temp, aColumn);
 							}
 						}
 					}
@@ -2183,11 +2183,11 @@ namespace Extreme
 						for (int j = 0; j < n; ++j)
 						{
 							Array1D<double> bColumn = b.Column(j);
-							QQ.O(m, alpha, bColumn);
+							ArrayKernels.O(m, alpha, bColumn);
 							for (int k = m - 1; k >= 0; --k)
 							{
 								Array1D<double> aColumn = a.Column(k);
-								QQ.O(k, bColumn, -bColumn[k], aColumn);
+								ArrayKernels.O(k, bColumn, -bColumn[k], aColumn);
 							}
 						}
 					}
@@ -2205,7 +2205,7 @@ namespace Extreme
 								// In the row-oriented forms, alpha is applied to b[k] as it is
 								// read, which matches prior scaling because each entry is used
 								// only after it has been solved.
-								bColumn[k] = (alpha * bColumn[k] - QQ.O(k, aColumn, bColumn)) / aColumn[k];
+								bColumn[k] = (alpha * bColumn[k] - ArrayKernels.O(k, aColumn, bColumn)) / aColumn[k];
 							}
 						}
 					}
@@ -2217,7 +2217,7 @@ namespace Extreme
 							for (int k = 0; k < m; ++k)
 							{
 								Array1D<double> aColumn = a.Column(k);
-								bColumn[k] = alpha * bColumn[k] - QQ.O(k, aColumn, bColumn);
+								bColumn[k] = alpha * bColumn[k] - ArrayKernels.O(k, aColumn, bColumn);
 							}
 						}
 					}
@@ -2232,13 +2232,13 @@ namespace Extreme
 						for (int j = 0; j < n; j++)
 						{
 							Array1D<double> bColumn = b.Column(j);
-							QQ.O(m, alpha, bColumn);
+							ArrayKernels.O(m, alpha, bColumn);
 							for (int k = 0; k < m; k++)
 							{
 								Array1D<double> aColumn = a.Column(k);
 								double temp;
 								bColumn[k] = temp = bColumn[k] / (aColumn[k]);
-								QQ.O(m - (k + 1), bColumn.From(k + 1), -temp, aColumn.From(k + 1));
+								ArrayKernels.O(m - (k + 1), bColumn.From(k + 1), -temp, aColumn.From(k + 1));
 							}
 						}
 					}
@@ -2247,11 +2247,11 @@ namespace Extreme
 						for (int j = 0; j < n; j++)
 						{
 							Array1D<double> bColumn = b.Column(j);
-							QQ.O(m, alpha, bColumn);
+							ArrayKernels.O(m, alpha, bColumn);
 							for (int k = 0; k < m; k++)
 							{
 								Array1D<double> aColumn = a.Column(k);
-								QQ.O(m - (k + 1), bColumn.From(k + 1), -bColumn[k], aColumn.From(k + 1));
+								ArrayKernels.O(m - (k + 1), bColumn.From(k + 1), -bColumn[k], aColumn.From(k + 1));
 							}
 						}
 					}
@@ -2266,7 +2266,7 @@ namespace Extreme
 							for (int k = m - 1; k >= 0; k--)
 							{
 								Array1D<double> aColumn = a.Column(k);
-								bColumn[k] = (alpha * bColumn[k] - QQ.O(m - (k + 1), aColumn.From(k + 1), bColumn.From(k + 1))) / aColumn[k];
+								bColumn[k] = (alpha * bColumn[k] - ArrayKernels.O(m - (k + 1), aColumn.From(k + 1), bColumn.From(k + 1))) / aColumn[k];
 							}
 						}
 					}
@@ -2277,7 +2277,7 @@ namespace Extreme
 							Array1D<double> bColumn = b.Column(j);
 							for (int k = m - 1; k >= 0; k--)
 							{
-								bColumn[k] = alpha * bColumn[k] - QQ.O(m - (k + 1), a.ColumnFrom(k + 1, k), bColumn.From(k + 1));
+								bColumn[k] = alpha * bColumn[k] - ArrayKernels.O(m - (k + 1), a.ColumnFrom(k + 1, k), bColumn.From(k + 1));
 							}
 						}
 					}
@@ -2299,9 +2299,9 @@ namespace Extreme
 					{
 						Array1D<double> bColumn = b.Column(j);
 						Array1D<double> aColumn = a.Column(j);
-						QQ.O(m, alpha, bColumn);
-						for (int k = 0; k < j; ++k) QQ.O(m, bColumn, -aColumn[k], b.Column(k));
-						if (diag == MatrixDiagonal.NonUnitDiagonal) QQ.O(m, 1 / aColumn[j], bColumn);
+						ArrayKernels.O(m, alpha, bColumn);
+						for (int k = 0; k < j; ++k) ArrayKernels.O(m, bColumn, -aColumn[k], b.Column(k));
+						if (diag == MatrixDiagonal.NonUnitDiagonal) ArrayKernels.O(m, 1 / aColumn[j], bColumn);
 					}
 				}
 				else
@@ -2313,9 +2313,9 @@ namespace Extreme
 					{
 						Array1D<double> aColumn = a.Column(j);
 						Array1D<double> bColumn = b.Column(j);
-						if (diag == MatrixDiagonal.NonUnitDiagonal) QQ.O(m, 1 / aColumn[j], bColumn);
-						for (int k = 0; k < j; ++k) QQ.O(m, b.Column(k), -aColumn[k], bColumn);
-						QQ.O(m, alpha, bColumn);
+						if (diag == MatrixDiagonal.NonUnitDiagonal) ArrayKernels.O(m, 1 / aColumn[j], bColumn);
+						for (int k = 0; k < j; ++k) ArrayKernels.O(m, b.Column(k), -aColumn[k], bColumn);
+						ArrayKernels.O(m, alpha, bColumn);
 					}
 				}
 			}
@@ -2327,9 +2327,9 @@ namespace Extreme
 					{
 						Array1D<double> aColumn = a.Column(j);
 						Array1D<double> bColumn = b.Column(j);
-						QQ.O(m, alpha, bColumn);
-						for (int k = j + 1; k < n; k++) QQ.O(m, bColumn, -aColumn[k], b.Column(k));
-						if (diag == MatrixDiagonal.NonUnitDiagonal) QQ.O(m, 1 / aColumn[j], bColumn);
+						ArrayKernels.O(m, alpha, bColumn);
+						for (int k = j + 1; k < n; k++) ArrayKernels.O(m, bColumn, -aColumn[k], b.Column(k));
+						if (diag == MatrixDiagonal.NonUnitDiagonal) ArrayKernels.O(m, 1 / aColumn[j], bColumn);
 					}
 				}
 				else
@@ -2338,9 +2338,9 @@ namespace Extreme
 					{
 						Array1D<double> aColumn = a.Column(j);
 						Array1D<double> bColumn = b.Column(j);
-						if (diag == MatrixDiagonal.NonUnitDiagonal) QQ.O(m, 1 / aColumn[j], bColumn);
-						for (int k = j + 1; k < n; k++) QQ.O(m, b.Column(k), -aColumn[k], bColumn);
-						QQ.O(m, alpha, bColumn);
+						if (diag == MatrixDiagonal.NonUnitDiagonal) ArrayKernels.O(m, 1 / aColumn[j], bColumn);
+						for (int k = j + 1; k < n; k++) ArrayKernels.O(m, b.Column(k), -aColumn[k], bColumn);
+						ArrayKernels.O(m, alpha, bColumn);
 					}
 				}
 			}
@@ -2363,11 +2363,11 @@ namespace Extreme
 						Array1D<double> cColumn = c.Column(j);
 						// beta is applied to the stored part of the column before any
 						// accumulation.
-						QQ.O(j + 1, beta, cColumn);
+						ArrayKernels.O(j + 1, beta, cColumn);
 						for (int l = 0; l < k; ++l)
 						{
 							Array1D<double> aColumn = a.Column(l);
-							QQ.O(j + 1, cColumn, alpha * aColumn[j], aColumn);
+							ArrayKernels.O(j + 1, cColumn, alpha * aColumn[j], aColumn);
 						}
 					}
 				}
@@ -2377,10 +2377,10 @@ namespace Extreme
 					{
 						Array1D<double> cColumn = c.Column(j);
 						Array1D<double> aColumn = a.Column(j);
-						QQ.O(j + 1, beta, cColumn);
+						ArrayKernels.O(j + 1, beta, cColumn);
 						for (int l = 0; l <= j; ++l)
 						{
-							cColumn[l] = cColumn[l] + alpha * QQ.O(k, a.Column(l), aColumn);
+							cColumn[l] = cColumn[l] + alpha * ArrayKernels.O(k, a.Column(l), aColumn);
 						}
 					}
 				}
@@ -2392,11 +2392,11 @@ namespace Extreme
 					for (int j = 0; j < n; ++j)
 					{
 						Array1D<double> cColumn = c.ColumnFrom(j, j);
-						QQ.O(n - j, beta, cColumn);
+						ArrayKernels.O(n - j, beta, cColumn);
 						for (int l = 0; l < k; ++l)
 						{
 							Array1D<double> aColumn = a.ColumnFrom(j, l);
-							QQ.O(n - j, cColumn, alpha * aColumn[0], aColumn);
+							ArrayKernels.O(n - j, cColumn, alpha * aColumn[0], aColumn);
 						}
 					}
 				}
@@ -2405,11 +2405,11 @@ namespace Extreme
 					for (int j = 0; j < n; ++j)
 					{
 						Array1D<double> cColumn = c.Column(j);
-						QQ.O(n - j, beta, cColumn.From(j));
+						ArrayKernels.O(n - j, beta, cColumn.From(j));
 						Array1D<double> aColumn = a.Column(j);
 						for (int l = j; l < n; ++l)
 						{
-							cColumn[l] = cColumn[l] + alpha * QQ.O(k, a.Column(l), aColumn);
+							cColumn[l] = cColumn[l] + alpha * ArrayKernels.O(k, a.Column(l), aColumn);
 						}
 					}
 				}
@@ -2430,13 +2430,13 @@ namespace Extreme
 					for (int j = 0; j < n; ++j)
 					{
 						Array1D<double> cColumn= c.Column(j);
-						QQ.O((j + 1), beta, cColumn);
+						ArrayKernels.O((j + 1), beta, cColumn);
 						for (int l = 0; l < k; ++l)
 						{
 							Array1D<double> aColumn = a.Column(l);
 							Array1D<double> bColumn = b.Column(l);
-							QQ.O((j + 1), cColumn, alpha * bColumn[j], aColumn);
-							QQ.O((j + 1), cColumn, alpha * aColumn[j], bColumn);
+							ArrayKernels.O((j + 1), cColumn, alpha * bColumn[j], aColumn);
+							ArrayKernels.O((j + 1), cColumn, alpha * aColumn[j], bColumn);
 						}
 					}
 				}
@@ -2447,11 +2447,11 @@ namespace Extreme
 						Array1D<double> cColumn = c.Column(j);
 						Array1D<double> aColumn = a.Column(j);
 						Array1D<double> bColumn = b.Column(j);
-						QQ.O((j + 1), beta, cColumn);
+						ArrayKernels.O((j + 1), beta, cColumn);
 						for (int l = 0; l <= j; ++l)
 						{
-							cColumn[l] = cColumn[l] + alpha * QQ.O(k, b.Column(l), aColumn);
-							cColumn[l] = cColumn[l] + alpha * QQ.O(k, a.Column(l), bColumn);
+							cColumn[l] = cColumn[l] + alpha * ArrayKernels.O(k, b.Column(l), aColumn);
+							cColumn[l] = cColumn[l] + alpha * ArrayKernels.O(k, a.Column(l), bColumn);
 
 						}
 					}
@@ -2464,13 +2464,13 @@ namespace Extreme
 					for (int j = 0; j < n; ++j)
 					{
 						Array1D<double> cColumn = c.ColumnFrom(j, j);
-						QQ.O((n - j), beta, cColumn);
+						ArrayKernels.O((n - j), beta, cColumn);
 						for (int l = 0; l < k; ++l)
 						{
 							Array1D<double> aColumn = a.ColumnFrom(j, l);
 							Array1D<double> bColumn = b.ColumnFrom(j, l);
-							QQ.O((n - j), cColumn, alpha * bColumn[0], aColumn);
-							QQ.O((n - j), cColumn, alpha * aColumn[0], bColumn);
+							ArrayKernels.O((n - j), cColumn, alpha * bColumn[0], aColumn);
+							ArrayKernels.O((n - j), cColumn, alpha * aColumn[0], bColumn);
 						}
 					}
 				}
@@ -2479,14 +2479,14 @@ namespace Extreme
 					for (int j = 0; j < n; ++j)
 					{
 						Array1D<double> cColumn = c.Column(j);
-						QQ.O((n - j), beta, cColumn.From(j));
+						ArrayKernels.O((n - j), beta, cColumn.From(j));
 						Array1D<double> aColumn = a.Column(j);
 						Array1D<double> bColumn = b.Column(j);
 						for (int l = j; l < n; ++l)
 						{
 							cColumn[l] = cColumn[l] +
-								alpha * (QQ.O(k, a.Column(l), bColumn) +
-								QQ.O(k, b.Column(l), aColumn));
+								alpha * (ArrayKernels.O(k, a.Column(l), bColumn) +
+								ArrayKernels.O(k, b.Column(l), aColumn));
 
 						}
 					}

@@ -137,7 +137,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                 cj = c.Column(j);
                 // Upper storage: scale the j entries above the diagonal by beta first, then scale
                 // only the real part of the diagonal.
-                QQ.O(j, (DoubleComplex)beta, cj);
+                ArrayKernels.O(j, (DoubleComplex)beta, cj);
                 c[j, j] = new DoubleComplex(beta * c[j, j].Re);
               }
             }
@@ -155,7 +155,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                 c[j, j] = new DoubleComplex(beta * c[j, j].Re);
                 // Lower storage: scale the diagonal first, then the n-j-1 entries below it. With j
                 // = n-1 the count is zero.
-                QQ.O(n - j - 1, (DoubleComplex)beta, cj.From(j + 1));
+                ArrayKernels.O(n - j - 1, (DoubleComplex)beta, cj.From(j + 1));
               }
             }
           }
@@ -174,7 +174,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                   // imaginary part of C[j,j] is dropped here so that the later updates build on a
                   // real diagonal.
                   if (beta != 1.0) { 
-                    QQ.O(j, (DoubleComplex)beta, cj);
+                    ArrayKernels.O(j, (DoubleComplex)beta, cj);
                     c[j, j] = new DoubleComplex(beta * c[j, j].Re);
                   } else c[j, j] = new DoubleComplex(c[j, j].Re);
                 }
@@ -187,7 +187,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                     // gives that column's share of the product with A's conjugate transpose in
                     // column j of C.
                     temp = Extreme.Mathematics.Generic.DoubleComplexOperations.Multiply((DoubleComplex)(double)alpha, DoubleComplex.Conjugate(aRowJ[l]));
-                    QQ.O(j, cj, temp, al);
+                    ArrayKernels.O(j, cj, temp, al);
                     // Only the real part is added on the diagonal. This keeps C[j,j] real even
                     // when rounding leaves a tiny imaginary part in the product.
                     cj[j] = new DoubleComplex(
@@ -206,7 +206,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                 } else { 
                   if (beta != 1.0) { 
                     c[j, j] = new DoubleComplex(beta * c[j, j].Re);
-                    QQ.O(n - j - 1, (DoubleComplex)beta, cj.From(j + 1));
+                    ArrayKernels.O(n - j - 1, (DoubleComplex)beta, cj.From(j + 1));
                   } else c[j, j] = new DoubleComplex(c[j, j].Re);
                 }
                 for(l = 0; l < k; l++) { 
@@ -217,7 +217,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                     // The rows below start at j+1, so they never touch the diagonal.
                     cj[j] = new DoubleComplex(
                       cj[j].Re + Extreme.Mathematics.Generic.DoubleComplexOperations.Multiply(temp, aRowJ[l]).Re);
-                    QQ.O(n - j - 1, cj.From(j + 1), temp, al.From(j + 1));
+                    ArrayKernels.O(n - j - 1, cj.From(j + 1), temp, al.From(j + 1));
                   }
                 }
               }
@@ -230,7 +230,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                 for(i = 0; i < j; i++) { 
                   ai = a.Column(i);
                   temp = new DoubleComplex(0.0);
-                  temp += QQ.Z(k, ai, aj);
+                  temp += ArrayKernels.Z(k, ai, aj);
                   // When beta is zero, the old C[i,j] is never read. Any NaN or infinity left in C
                   // is therefore overwritten rather than carried into the result.
                   if (beta == 0.0) cj[i] = Extreme.Mathematics.Generic.DoubleComplexOperations.Multiply((DoubleComplex)(double)alpha, temp);
@@ -258,7 +258,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                 for(i = j + 1; i < n; i++) { 
                   ai = a.Column(i);
                   temp = new DoubleComplex(0.0);
-                  temp += QQ.Z(k, ai, aj);
+                  temp += ArrayKernels.Z(k, ai, aj);
                   if (beta == 0.0) cj[i] = Extreme.Mathematics.Generic.DoubleComplexOperations.Multiply((DoubleComplex)(double)alpha, temp);
                   else cj[i] = Extreme.Mathematics.Generic.DoubleComplexOperations.Add(Extreme.Mathematics.Generic.DoubleComplexOperations.Multiply((DoubleComplex)(double)alpha, temp), Extreme.Mathematics.Generic.DoubleComplexOperations.Multiply((DoubleComplex)(double)beta, cj[i]));
                 }
@@ -394,12 +394,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                 cj = c.Column(j);
                 // Clear the j+1 entries of column j from the top down to and including the
                 // diagonal.
-                QQ.O<DoubleComplex>(j + 1, DoubleComplex.Zero, cj);
+                ArrayKernels.O<DoubleComplex>(j + 1, DoubleComplex.Zero, cj);
               }
             } else { 
               for(j = 0; j < n; j++) { 
                 cj = c.Column(j);
-                QQ.O(j, (DoubleComplex)beta, cj);
+                ArrayKernels.O(j, (DoubleComplex)beta, cj);
                 c[j, j] = new DoubleComplex(beta * c[j, j].Re);
               }
             }
@@ -408,13 +408,13 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
               for(j = 0; j < n; j++) { 
                 cj = c.Column(j);
                 // Clear the n-j entries of column j from the diagonal down.
-                QQ.O<DoubleComplex>(n - j, DoubleComplex.Zero, cj.From(j));
+                ArrayKernels.O<DoubleComplex>(n - j, DoubleComplex.Zero, cj.From(j));
               }
             } else { 
               for(j = 0; j < n; j++) { 
                 cj = c.Column(j);
                 c[j, j] = new DoubleComplex(beta * c[j, j].Re);
-                QQ.O(n - j - 1, (DoubleComplex)beta, cj.From(j + 1));
+                ArrayKernels.O(n - j - 1, (DoubleComplex)beta, cj.From(j + 1));
               }
             }
           }
@@ -428,10 +428,10 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                 cj = c.Column(j);
                 aRowJ = a.Row(j);
                 bRowJ = b.Row(j);
-                if (beta == DoubleComplex.Zero.Re) QQ.O<DoubleComplex>(j + 1, DoubleComplex.Zero, cj);
+                if (beta == DoubleComplex.Zero.Re) ArrayKernels.O<DoubleComplex>(j + 1, DoubleComplex.Zero, cj);
                 else { 
                   if (beta != 1.0) { 
-                    QQ.O(j, (DoubleComplex)beta, cj);
+                    ArrayKernels.O(j, (DoubleComplex)beta, cj);
                     c[j, j] = new DoubleComplex(beta * c[j, j].Re);
                   } else c[j, j] = new DoubleComplex(c[j, j].Re);
                 }
@@ -467,10 +467,10 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                 cj = c.Column(j);
                 aRowJ = a.Row(j);
                 bRowJ = b.Row(j);
-                if (beta == DoubleComplex.Zero.Re) QQ.O<DoubleComplex>(n - j, DoubleComplex.Zero, cj.From(j));
+                if (beta == DoubleComplex.Zero.Re) ArrayKernels.O<DoubleComplex>(n - j, DoubleComplex.Zero, cj.From(j));
                 else { 
                   if (beta != 1.0) { 
-                    QQ.O(n - j - 1, (DoubleComplex)beta, cj.From(j + 1));
+                    ArrayKernels.O(n - j - 1, (DoubleComplex)beta, cj.From(j + 1));
                     c[j, j] = new DoubleComplex(beta * c[j, j].Re);
                   } else c[j, j] = new DoubleComplex(c[j, j].Re);
                 }
@@ -504,8 +504,8 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                 for(i = 0; i <= j; i++) { 
                   ai = a.Column(i);
                   bi = b.Column(i);
-                  temp1 = QQ.Z(k, ai, bj);
-                  temp2 = QQ.Z(k, bi, aj);
+                  temp1 = ArrayKernels.Z(k, ai, bj);
+                  temp2 = ArrayKernels.Z(k, bi, aj);
                   // For i == j the result is forced real, and only the real part of the old
                   // diagonal is scaled by beta.
                   if (i == j) { 
@@ -539,8 +539,8 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                 for(i = j; i < n; i++) { 
                   ai = a.Column(i);
                   bi = b.Column(i);
-                  temp1 = QQ.Z(k, ai, bj);
-                  temp2 = QQ.Z(k, bi, aj);
+                  temp1 = ArrayKernels.Z(k, ai, bj);
+                  temp2 = ArrayKernels.Z(k, bi, aj);
                   if (i == j) { 
                     if (beta == DoubleComplex.Zero.Re) 
                       cj[j] = new DoubleComplex(

@@ -797,7 +797,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                                         //                             A(j,j) = 0:  Set x(1:n) = 0, x(j) = 1, and
                                         //                             scale = 0, and compute a solution to A**T*x = 0.
                                         //
-                                        QQ.O<DoubleComplex>(n, DoubleComplex.Zero, x);
+                                        ArrayKernels.O<DoubleComplex>(n, DoubleComplex.Zero, x);
                                         i = n;
                                         x[j] = DoubleComplex.One;
                                         scale = 0.0;
@@ -935,7 +935,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                                         //                             A(j,j) = 0:  Set x(1:n) = 0, x(j) = 1, and
                                         //                             scale = 0, and compute a solution to A**H*x = 0.
                                         //
-                                        QQ.O<DoubleComplex>(n, DoubleComplex.Zero, x);
+                                        ArrayKernels.O<DoubleComplex>(n, DoubleComplex.Zero, x);
                                         i = n;
                                         x[j] = DoubleComplex.One;
                                         scale = 0.0;
@@ -1254,7 +1254,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                     aj = a.Column(j);
                     // The upper part of column j is rows 0 to j, capped at m for wide matrices.
                     // With m = 2 and j = 4, two rows are copied.
-                    QQ.O<DoubleComplex>(Math.Min(j + 1, m), aj, bj);
+                    ArrayKernels.O<DoubleComplex>(Math.Min(j + 1, m), aj, bj);
                 }
             } else if (uplo == MatrixTriangle.Lower) {
                 for (j = 0; j < n; j++) {
@@ -1262,14 +1262,14 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                     aj = a.Column(j);
                     // The lower part of column j is rows j to m - 1, copied from the diagonal
                     // down.
-                    QQ.O<DoubleComplex>(m - j, aj.From(j), bj.From(j));
+                    ArrayKernels.O<DoubleComplex>(m - j, aj.From(j), bj.From(j));
                 }
             } else {
                 // Any uplo other than Upper or Lower copies the full m by n matrix.
                 for (j = 0; j < n; j++) {
                     bj = b.Column(j);
                     aj = a.Column(j);
-                    QQ.O<DoubleComplex>(m, aj, bj);
+                    ArrayKernels.O<DoubleComplex>(m, aj, bj);
                 }
             }
             //

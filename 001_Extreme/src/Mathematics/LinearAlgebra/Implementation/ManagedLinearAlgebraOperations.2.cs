@@ -701,11 +701,11 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 				// infinity already in c does not carry into the result.
 				if (beta == DoubleComplex.Zero) {
 					for (j = 0; j < n; j++) {
-						QQ.O<DoubleComplex>(m, DoubleComplex.Zero, c.Column(j));
+						ArrayKernels.O<DoubleComplex>(m, DoubleComplex.Zero, c.Column(j));
 					}
 				} else {
 					for (j = 0; j < n; j++) {
-						QQ.O(m, beta, c.Column(j));
+						ArrayKernels.O(m, beta, c.Column(j));
 					}
 				}
 				return;
@@ -797,7 +797,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 						} else {
 							temp1 = alpha * aRow[k];
 						}
-						QQ.O(m, cColumn, temp1, bColumn1);
+						ArrayKernels.O(m, cColumn, temp1, bColumn1);
 					}
 
 					// For k > j the roles swap: upper storage reads A(j,k) from row j, lower
@@ -809,7 +809,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 						} else {
 							temp1 = alpha * aColumn[k];
 						}
-						QQ.O(m, cColumn, temp1, bColumn1);
+						ArrayKernels.O(m, cColumn, temp1, bColumn1);
 					}
 
 				}
@@ -891,21 +891,21 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 				if (upper) {
 					if (beta == DoubleComplex.Zero) {
 						for (j = 0; j < n; j++) {
-							QQ.O<DoubleComplex>(j + 1, DoubleComplex.Zero, c.Column(j));
+							ArrayKernels.O<DoubleComplex>(j + 1, DoubleComplex.Zero, c.Column(j));
 						}
 					} else {
 						for (j = 0; j < n; j++) {
-							QQ.O(j + 1, beta, c.Column(j));
+							ArrayKernels.O(j + 1, beta, c.Column(j));
 						}
 					}
 				} else {
 					if (beta == DoubleComplex.Zero) {
 						for (j = 0; j < n; j++) {
-							QQ.O<DoubleComplex>(n - j, DoubleComplex.Zero, c.Column(j).From(j));
+							ArrayKernels.O<DoubleComplex>(n - j, DoubleComplex.Zero, c.Column(j).From(j));
 						}
 					} else {
 						for (j = 0; j < n; j++) {
-							QQ.O(n - j, beta, c.Column(j).From(j));
+							ArrayKernels.O(n - j, beta, c.Column(j).From(j));
 						}
 					}
 				}
@@ -924,9 +924,9 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 						// Beta is applied once per column, before any accumulation. Beta zero
 						// clears the column instead of multiplying, and beta one skips the pass.
 						if (beta == DoubleComplex.Zero) {
-							QQ.O<DoubleComplex>(j + 1, DoubleComplex.Zero, cColumn);
+							ArrayKernels.O<DoubleComplex>(j + 1, DoubleComplex.Zero, cColumn);
 						} else if (beta != DoubleComplex.One) {
-							QQ.O(j + 1, beta, cColumn);
+							ArrayKernels.O(j + 1, beta, cColumn);
 						}
 
 						for (Int32 l = 0; l < k; l++) {
@@ -936,7 +936,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 							// l out of C.
 							if (aRowJ[l] != DoubleComplex.Zero) {
 								temp = alpha * aRowJ[l];
-								QQ.O(j + 1, cColumn, temp, aColumnL);
+								ArrayKernels.O(j + 1, cColumn, temp, aColumnL);
 							}
 						}
 					}
@@ -948,17 +948,17 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 						ArraySlice<DoubleComplex> aRowJ = a.Row(j);
 
 						if (beta == DoubleComplex.Zero) {
-							QQ.O<DoubleComplex>(n - j, DoubleComplex.Zero, cColumn.From(j));
+							ArrayKernels.O<DoubleComplex>(n - j, DoubleComplex.Zero, cColumn.From(j));
 
 						} else if (beta != DoubleComplex.One) {
-							QQ.O(n - j, beta, cColumn.From(j));
+							ArrayKernels.O(n - j, beta, cColumn.From(j));
 						}
 
 						for (Int32 l = 0; l < k; l++) {
 							Array1D<DoubleComplex> aColumnL = a.Column(l);
 							if (aRowJ[l] != DoubleComplex.Zero) {
 								temp = alpha * aRowJ[l];
-								QQ.O(n - j, cColumn.From(j), temp, aColumnL.From(j));
+								ArrayKernels.O(n - j, cColumn.From(j), temp, aColumnL.From(j));
 							}
 						}
 					}
@@ -975,7 +975,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 							Array1D<DoubleComplex> aColumnI = a.Column(i);
 
 							temp = DoubleComplex.Zero;
-							temp += QQ.O(k, aColumnI, aColumnJ);
+							temp += ArrayKernels.O(k, aColumnI, aColumnJ);
 
 							// Beta zero overwrites the entry without reading it, so old contents
 							// of c never reach the result.
@@ -996,7 +996,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 							Array1D<DoubleComplex> aColumnI = a.Column(i);
 
 							temp = DoubleComplex.Zero;
-							temp += QQ.O(k, aColumnI, aColumnJ);
+							temp += ArrayKernels.O(k, aColumnI, aColumnJ);
 
 							if (beta == DoubleComplex.Zero) {
 								cColumn[i] = alpha * temp;

@@ -105,7 +105,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                         for (j = 0; j < n; j++)
                         {
                             var cColumn = c.Column(j);
-                            QQ.O<DoubleComplex>(j + 1, DoubleComplex.Zero, cColumn);
+                            ArrayKernels.O<DoubleComplex>(j + 1, DoubleComplex.Zero, cColumn);
                             i = j + 1;
                         }
                     }
@@ -114,7 +114,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                         for (j = 0; j < n; j++)
                         {
                             var cColumn = c.Column(j);
-                            QQ.O(j + 1, beta, cColumn);
+                            ArrayKernels.O(j + 1, beta, cColumn);
                             i = j + 1;
                         }
                     }
@@ -128,7 +128,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                         for (j = 0; j < n; j++)
                         {
                             var cColumn = c.Column(j);
-                            QQ.O<DoubleComplex>(n - j, DoubleComplex.Zero, cColumn.From(j));
+                            ArrayKernels.O<DoubleComplex>(n - j, DoubleComplex.Zero, cColumn.From(j));
                             i = n;
                         }
                     }
@@ -137,7 +137,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                         for (j = 0; j < n; j++)
                         {
                             var cColumn = c.Column(j);
-                            QQ.O(n - j, beta, cColumn.From(j));
+                            ArrayKernels.O(n - j, beta, cColumn.From(j));
                             i = n;
                         }
                     }
@@ -159,12 +159,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                             // skips the scaling.
                             if (beta == DoubleComplex.Zero)
                             {
-                                QQ.O<DoubleComplex>(j + 1, DoubleComplex.Zero, cColumn);
+                                ArrayKernels.O<DoubleComplex>(j + 1, DoubleComplex.Zero, cColumn);
                                 i = j + 1;
                             }
                             else if (beta != DoubleComplex.One)
                             {
-                                QQ.O(j + 1, beta, cColumn);
+                                ArrayKernels.O(j + 1, beta, cColumn);
                                 i = j + 1;
                             }
                             for (l = 0; l < k; l++)
@@ -197,12 +197,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                             var bRow = b.Row(j);
                             if (beta == DoubleComplex.Zero)
                             {
-                                QQ.O<DoubleComplex>(n - j, DoubleComplex.Zero, cColumn.From(j));
+                                ArrayKernels.O<DoubleComplex>(n - j, DoubleComplex.Zero, cColumn.From(j));
                                 i = n;
                             }
                             else if (beta != DoubleComplex.One)
                             {
-                                QQ.O(n - j, beta, cColumn.From(j));
+                                ArrayKernels.O(n - j, beta, cColumn.From(j));
                                 i = n;
                             }
                             for (l = 0; l < k; l++)
@@ -383,11 +383,11 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             if (x.Stride == 1)
             {
                 var xValues = x.AsArray1D();
-                QQ.O(n, a, xValues);
+                ArrayKernels.O(n, a, xValues);
                 return;
             }
 
-            QQ.O(n, a, x);
+            ArrayKernels.O(n, a, x);
         }
         public override void MultiplyInPlace(int n, double da, Extreme.Collections.ArraySlice<DoubleComplex> x)
         {
@@ -399,11 +399,11 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             if (x.Stride == 1)
             {
                 var xValues = new Array1D<DoubleComplex>(x.Values, x.Offset);
-                QQ.O(n, (DoubleComplex)da, xValues);
+                ArrayKernels.O(n, (DoubleComplex)da, xValues);
                 return;
             }
 
-            QQ.O(n, (DoubleComplex)da, x);
+            ArrayKernels.O(n, (DoubleComplex)da, x);
         }
 
         public override void MultiplyAndAddInPlace(int n, DoubleComplex a, Extreme.Collections.ArraySlice<DoubleComplex> x, Extreme.Collections.ArraySlice<DoubleComplex> y)
@@ -426,11 +426,11 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             {
                 var xValues = x.AsArray1D();
                 var yValues = y.AsArray1D();
-                QQ.O(n, yValues, a, xValues);
+                ArrayKernels.O(n, yValues, a, xValues);
                 return;
             }
 
-            QQ.V(n, y, a, x);
+            ArrayKernels.V(n, y, a, x);
         }
 
         /// <summary>
@@ -450,10 +450,10 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             {
                 var xValues = x.AsArray1D();
                 var yValues = y.AsArray1D();
-                return QQ.Z(n, xValues, yValues);
+                return ArrayKernels.Z(n, xValues, yValues);
             }
 
-            return QQ.AB(n, x, y);
+            return ArrayKernels.AB(n, x, y);
         }
 
         public override DoubleComplex DotProduct(int n, Extreme.Collections.ArraySlice<DoubleComplex> x, Extreme.Collections.ArraySlice<DoubleComplex> y)
@@ -469,10 +469,10 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             {
                 var xValues = x.AsArray1D();
                 var yValues = y.AsArray1D();
-                return QQ.O(n, xValues, yValues);
+                return ArrayKernels.O(n, xValues, yValues);
             }
 
-            return QQ.V(n, x, y);
+            return ArrayKernels.V(n, x, y);
         }
 
         public override void Swap(int n, Extreme.Collections.ArraySlice<DoubleComplex> x, Extreme.Collections.ArraySlice<DoubleComplex> y)
@@ -488,11 +488,11 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             {
                 var xValues = x.AsArray1D();
                 var yValues = y.AsArray1D();
-                QQ.Z<DoubleComplex>(n, xValues, yValues);
+                ArrayKernels.Z<DoubleComplex>(n, xValues, yValues);
                 return;
             }
 
-            QQ.AB<DoubleComplex>(n, x, y);
+            ArrayKernels.AB<DoubleComplex>(n, x, y);
         }
 
         public override void Copy(int n, Extreme.Collections.ArraySlice<DoubleComplex> x, Extreme.Collections.ArraySlice<DoubleComplex> y)
@@ -508,11 +508,11 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             {
                 var xValues = x.AsArray1D();
                 var yValues = y.AsArray1D();
-                QQ.O<DoubleComplex>(n, xValues, yValues);
+                ArrayKernels.O<DoubleComplex>(n, xValues, yValues);
                 return;
             }
 
-            QQ.V<DoubleComplex>(n, x, y);
+            ArrayKernels.V<DoubleComplex>(n, x, y);
         }
         /// <summary>
         /// This is the scaled sum of squares from the reference DZNRM2. The norm is
@@ -766,9 +766,9 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 // ConjugateTranspose as transposed.
                 int n1 = ((transA & TransposeOperation.Transpose) == 0 ? m : n);
                 if (beta == DoubleComplex.Zero)
-                    QQ.O<DoubleComplex>(n1, DoubleComplex.Zero, y);
+                    ArrayKernels.O<DoubleComplex>(n1, DoubleComplex.Zero, y);
                 else
-                    QQ.O(n1, beta, y);
+                    ArrayKernels.O(n1, beta, y);
             }
 
             if (alpha.IsZero)
@@ -780,7 +780,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                     {
                         var xj = x[j];
                         if (!xj.IsZero)
-                            QQ.O(m, y, alpha * xj, a.Column(j));
+                            ArrayKernels.O(m, y, alpha * xj, a.Column(j));
                     }
 
                     break;
@@ -790,7 +790,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 case TransposeOperation.ConjugateTranspose:
                     for (int i = 0; i < n; i++)
                     {
-                        y[i] = y[i] + alpha * QQ.AB(m, a.Column(i), x);
+                        y[i] = y[i] + alpha * ArrayKernels.AB(m, a.Column(i), x);
                     }
 
                     break;
@@ -817,7 +817,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 case TransposeOperation.Transpose:
                     for (int i = 0; i < n; i++)
                     {
-                        y[i] = y[i] + alpha * QQ.V(m, a.Column(i), x);
+                        y[i] = y[i] + alpha * ArrayKernels.V(m, a.Column(i), x);
                     }
 
                     break;

@@ -327,7 +327,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 temp = new DoubleComplex(alpha.Re * temp.Re - alpha.Im * temp.Im,
                     alpha.Im * temp.Re + alpha.Re * temp.Im);
                 a_j = a.Column(j);
-                QQ.V(m, a_j, temp, x);
+                ArrayKernels.V(m, a_j, temp, x);
             }
         }
 
@@ -346,7 +346,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 // This is alpha*conj(y[j]). For example alpha=1 and y[j]=i give 0-1i.
                 temp = new DoubleComplex(alpha.Re * temp.Re + alpha.Im * temp.Im,
                     alpha.Im * temp.Re - alpha.Re * temp.Im);
-                QQ.V(m, a.Column(j), temp, x);
+                ArrayKernels.V(m, a.Column(j), temp, x);
             }
         }
 

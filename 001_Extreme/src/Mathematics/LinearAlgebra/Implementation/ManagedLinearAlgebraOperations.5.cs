@@ -149,10 +149,10 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                             // result.
                             if (beta == DoubleComplex.Zero)
                             {
-                                QQ.O<DoubleComplex>(leny, DoubleComplex.Zero, y);
+                                ArrayKernels.O<DoubleComplex>(leny, DoubleComplex.Zero, y);
                             }
                             else {
-                                QQ.O(leny, beta, y);
+                                ArrayKernels.O(leny, beta, y);
                             }
                         }
                         else {

@@ -170,7 +170,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
 					for (j = 0; j < n; j++)
 					{
 						var cColumn = c.Column(j);
-						QQ.O<DoubleComplex>(m, DoubleComplex.Zero, cColumn);
+						ArrayKernels.O<DoubleComplex>(m, DoubleComplex.Zero, cColumn);
 						i = m;
 					}
 				}
@@ -179,7 +179,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
 					for (j = 0; j < n; j++)
 					{
 						var cColumn = c.Column(j);
-						QQ.O(m, beta, cColumn);
+						ArrayKernels.O(m, beta, cColumn);
 						i = m;
 					}
 				}
@@ -202,12 +202,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
 							// one needs no pass over the column.
 							if (beta == DoubleComplex.Zero)
 							{
-								QQ.O<DoubleComplex>(m, DoubleComplex.Zero, cColumn);
+								ArrayKernels.O<DoubleComplex>(m, DoubleComplex.Zero, cColumn);
 								i = m;
 							}
 							else if (beta != DoubleComplex.One)
 							{
-								QQ.O(m, beta, cColumn);
+								ArrayKernels.O(m, beta, cColumn);
 								i = m;
 							}
 
@@ -219,7 +219,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
 								if (bColumn[l] != DoubleComplex.Zero)
 								{
 									temp = alpha * bColumn[l];
-									QQ.O(m, cColumn, temp, aColumn);
+									ArrayKernels.O(m, cColumn, temp, aColumn);
 									i = m;
 								}
 							}
@@ -238,7 +238,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
 							{
 								var aColumn = a.Column(i);
 								temp = DoubleComplex.Zero;
-								temp += QQ.Z(k, aColumn, bColumn);
+								temp += ArrayKernels.Z(k, aColumn, bColumn);
 								l = k;
 								// As above, a zero beta ignores the old C value instead of
 								// multiplying it.
@@ -259,7 +259,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
 							{
 								var aColumn = a.Column(i);
 								temp = DoubleComplex.Zero;
-								temp += QQ.O(k, aColumn, bColumn);
+								temp += ArrayKernels.O(k, aColumn, bColumn);
 								l = k;
 								if (beta == DoubleComplex.Zero)
 									cColumn[i] = alpha * temp;
@@ -283,12 +283,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
 								var bRow = b.Row(j);
 								if (beta == DoubleComplex.Zero)
 								{
-									QQ.O<DoubleComplex>(m, DoubleComplex.Zero, cColumn);
+									ArrayKernels.O<DoubleComplex>(m, DoubleComplex.Zero, cColumn);
 									i = m;
 								}
 								else if (beta != DoubleComplex.One)
 								{
-									QQ.O(m, beta, cColumn);
+									ArrayKernels.O(m, beta, cColumn);
 									i = m;
 								}
 
@@ -298,7 +298,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
 									if (bRow[l] != DoubleComplex.Zero)
 									{
 										temp = Generic.DoubleComplexOperations.ConjugateMultiply(bRow[l], alpha);
-										QQ.O(m, cColumn, temp, aColumn);
+										ArrayKernels.O(m, cColumn, temp, aColumn);
 										i = m;
 									}
 								}
@@ -313,12 +313,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
 								var bRow = b.Row(j);
 								if (beta == DoubleComplex.Zero)
 								{
-									QQ.O<DoubleComplex>(m, DoubleComplex.Zero, cColumn);
+									ArrayKernels.O<DoubleComplex>(m, DoubleComplex.Zero, cColumn);
 									i = m;
 								}
 								else if (beta != DoubleComplex.One)
 								{
-									QQ.O(m, beta, cColumn);
+									ArrayKernels.O(m, beta, cColumn);
 									i = m;
 								}
 
@@ -328,7 +328,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
 									if (bRow[l] != DoubleComplex.Zero)
 									{
 										temp = bRow[l] * alpha;
-										QQ.O(m, cColumn, temp, aColumn);
+										ArrayKernels.O(m, cColumn, temp, aColumn);
 										i = m;
 									}
 								}
@@ -368,7 +368,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
 								{
 									var aColumn = a.Column(i);
 									temp = DoubleComplex.Zero;
-									temp += QQ.AB(k, aColumn, bRow);
+									temp += ArrayKernels.AB(k, aColumn, bRow);
 									l = k;
 									if (beta == DoubleComplex.Zero)
 										cColumn[i] = alpha * temp;
@@ -411,7 +411,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
 								{
 									var aColumn = a.Column(i);
 									temp = DoubleComplex.Zero;
-									temp += QQ.V(k, aColumn, bRow);
+									temp += ArrayKernels.V(k, aColumn, bRow);
 									l = k;
 									if (beta == DoubleComplex.Zero)
 										cColumn[i] = alpha * temp;

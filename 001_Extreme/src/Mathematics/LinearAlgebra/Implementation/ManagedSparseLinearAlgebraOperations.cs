@@ -331,9 +331,9 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             if (alpha == 0.0)
             {
                 if (beta == 0.0)
-                    QQ.O<Double>(m, 0.0, y);
+                    ArrayKernels.O<Double>(m, 0.0, y);
                 else if (beta != 1.0)
-                    QQ.O(m, beta, y);
+                    ArrayKernels.O(m, beta, y);
                 return;
             }
 
@@ -359,9 +359,9 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 case MatrixStructure.Diagonal:
                     // In the diagonal case, y is scaled by beta over k entries first. The
                     // additions below then accumulate into the already-scaled values.
-                    QQ.O(k, beta, y);
+                    ArrayKernels.O(k, beta, y);
                     if (matrixDiagonal == MatrixDiagonal.UnitDiagonal)
-                        QQ.V(k, y, alpha, x);
+                        ArrayKernels.V(k, y, alpha, x);
                     else
                     {
                         for (int i = 0; i < k; i++)

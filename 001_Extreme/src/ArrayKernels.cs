@@ -5,7 +5,7 @@ using Extreme.Mathematics.Generic;
 
 namespace Extreme
 {
-  static class QQ
+  static class ArrayKernels
   {
     #region (DoubleComplex r, Array1D<DoubleComplex> x)
     /// <summary>
