@@ -91,14 +91,14 @@ namespace Extreme.Tests
             double inf = double.PositiveInfinity;
             var model = new SparseLinearModel(matrix, new double[] { 8, 32, 0, 0 },
                 new double[] { 0, 0, -10, -20 }, new double[] { inf, inf, inf, inf });
-            var scaling = new JS(model);
-            scaling.O();
+            var scaling = new LinearProgramScaling(model);
+            scaling.Apply();
             Assert.Equal(new[] { 1.0, 0.5, 0.0625, 1.0 }, model.ConstraintMatrix.ToArray(MatrixElementOrder.ColumnMajor));
             Assert.Equal(2, model.ObjectiveFunction[0]);
             Assert.Equal(2, model.ObjectiveFunction[1]);
             model.SolutionValues[0] = 4;
             model.SolutionValues[1] = 16;
-            scaling.V();
+            scaling.Undo();
             Assert.Equal(new[] { 4.0, 2.0, 1.0, 16.0 }, model.ConstraintMatrix.ToArray(MatrixElementOrder.ColumnMajor));
             Assert.Equal(8, model.ObjectiveFunction[0]);
             Assert.Equal(1, model.SolutionValues[0]);

@@ -3,13 +3,13 @@ namespace Extreme {
     using Extreme.Mathematics;
     using Extreme.Mathematics.LinearAlgebra;
 
-    class JS : BS {
+    class LinearProgramScaling : LinearProgramTransformation {
         double boundScale = 1;
         bool scaleColumnsFirst;
         Vector rowScale;
         Vector columnScale;
 
-        public JS(LinearProgramModel preprocessedLinearProgram) : base(preprocessedLinearProgram) { }
+        public LinearProgramScaling(LinearProgramModel preprocessedLinearProgram) : base(preprocessedLinearProgram) { }
 
         /// <summary>
         /// Rounds x to a power of two by keeping only its sign and exponent. If the top mantissa
@@ -29,7 +29,7 @@ namespace Extreme {
         /// matrix, the right-hand sides and the column bounds. Rows or columns whose largest entry
         /// is zero get factor 1, so no later step divides by zero.
         /// </summary>
-        public override BS O() {
+        public override LinearProgramTransformation Apply() {
             int dimension = anq.RowCount;
             int n = anq.ColumnCount;
             if (dimension == 0 || n == 0) return this;
@@ -172,7 +172,7 @@ namespace Extreme {
         /// Undoes the scaling in the reverse order to the one applied, and also rescales the
         /// solution and the dual values.
         /// </summary>
-        public override void V() {
+        public override void Undo() {
             int rowCount = anq.RowCount;
             int columnCount = anq.ColumnCount;
             if (rowCount == 0 || columnCount == 0)
