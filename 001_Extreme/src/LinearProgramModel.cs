@@ -457,7 +457,7 @@ namespace Extreme
             // only create equal copies.
             if (storageConverter == null)
                 storageConverter = new System.Converter<Extreme.Mathematics.Vector, SparseArray<double>>(ToStorage);
-            return DV.O(vecs, storageConverter.Invoke);
+            return ArrayHelpers.Map(vecs, storageConverter.Invoke);
         }
 
         /// <summary>

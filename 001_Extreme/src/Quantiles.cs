@@ -72,15 +72,15 @@ namespace Extreme
         public static double[] V(this IList<double> data, double[] probabilities)
         {
             if (data.Count == 0) {
-                return DV.O<double>(probabilities.Length, DoubleMissingValue);
+                return ArrayHelpers.Create<double>(probabilities.Length, DoubleMissingValue);
             }
 
             if (data.Count == 1) {
-                return DV.O<double>(probabilities.Length, i => data[0]);
+                return ArrayHelpers.Create<double>(probabilities.Length, i => data[0]);
             }
             var sorted = data.ToArray();
             Array.Sort(sorted);
-            return DV.O<double, double>(probabilities, p => O(sorted, p));
+            return ArrayHelpers.Map<double, double>(probabilities, p => O(sorted, p));
         }
 
         /// <summary>
@@ -126,15 +126,15 @@ namespace Extreme
         public static double[] V(this IList<int> data, double[] probabilities)
         {
             if (data.Count == 0) {
-                return DV.O<double>(probabilities.Length, IntMissingValue);
+                return ArrayHelpers.Create<double>(probabilities.Length, IntMissingValue);
             }
 
             if (data.Count == 1) {
-                return DV.O<double>(probabilities.Length, i => data[0]);
+                return ArrayHelpers.Create<double>(probabilities.Length, i => data[0]);
             }
             var sorted = data.ToArray();
             Array.Sort(sorted);
-            return DV.O<double, double>(probabilities, p => O(sorted, p));
+            return ArrayHelpers.Map<double, double>(probabilities, p => O(sorted, p));
         }
         
         /// <summary>
@@ -182,15 +182,15 @@ namespace Extreme
         public static DateTime[] O(this IList<DateTime> data, double[] probabilities)
         {
             if (data.Count == 0) {
-                return DV.O<DateTime>(probabilities.Length, DateTimeMissingValue);
+                return ArrayHelpers.Create<DateTime>(probabilities.Length, DateTimeMissingValue);
             }
 
             if (data.Count == 1) {
-                return DV.O<DateTime>(probabilities.Length, i => data[0]);
+                return ArrayHelpers.Create<DateTime>(probabilities.Length, i => data[0]);
             }
             var sorted = data.ToArray();
             Array.Sort(sorted);
-            return DV.O<double, DateTime>(probabilities, p => O(sorted, p));
+            return ArrayHelpers.Map<double, DateTime>(probabilities, p => O(sorted, p));
         }
         private static double DoubleMissingValue(int index) => double.NaN;
         private static double IntMissingValue(int index) => double.NaN;

@@ -99,7 +99,7 @@ internal static class SparseArrayOperations
 
     for (int i = ai; i < ae && bi < be; i++)
     {
-      if (!DV.O(index2, bi, be - bi, index[i], out bi))
+      if (!ArrayHelpers.BinarySearch(index2, bi, be - bi, index[i], out bi))
         continue;
 
       // Advancing bi past the match makes the next search start after it.

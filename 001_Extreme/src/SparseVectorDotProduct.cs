@@ -97,7 +97,7 @@ namespace Extreme
             {
                 // The search restarts at the last position reached, so each pass looks only at the
                 // rest of the sorted indices.
-                bool found = DV.O(uind, i, iend - i, vind[vi], out i);
+                bool found = ArrayHelpers.BinarySearch(uind, i, iend - i, vind[vi], out i);
                 if (found)
                     sum = Extreme.Mathematics.Operations<A>.Add(sum, Extreme.Mathematics.Operations<A>.Multiply(v[vi], u[i++]));
             }

@@ -299,7 +299,7 @@ namespace Extreme.Statistics
             // call.
             DenseMatrix work = Matrix.Create(correlations.RowCount, correlations.ColumnCount);
 
-            VariableStatus[] status = DV.O<VariableStatus>(variableCount, index => VariableStatus.Excluded);
+            VariableStatus[] status = ArrayHelpers.Create<VariableStatus>(variableCount, index => VariableStatus.Excluded);
             double[] enterStatistics = new double[variableCount];
             double[] removeStatistics = new double[variableCount];
 
@@ -712,7 +712,7 @@ namespace Extreme.Statistics
             {
                 BuildObservations(
                     DependentVariable,
-                    DV.O<NumericalVariable>(
+                    ArrayHelpers.Create<NumericalVariable>(
                         IndependentVariables.Count,
                         index => IndependentVariables[index] as NumericalVariable));
             }

@@ -156,7 +156,7 @@ namespace Extreme.Mathematics.LinearAlgebra
                 return;
 
             // Sort according to index
-            DV.BB(this.indexes, this.data, 0, this.indexes.Length);
+            ArrayHelpers.SortByKeys(this.indexes, this.data, 0, this.indexes.Length);
 
             // Check for duplicate indexes:
             int lastIndex = this.indexes[0];
@@ -204,7 +204,7 @@ namespace Extreme.Mathematics.LinearAlgebra
         {
             // Only the live prefix is searched. When the index is absent, position receives the
             // slot where it would be inserted to keep the order.
-            return DV.O(indexes, 0, nonZeroCount, index, out position);
+            return ArrayHelpers.BinarySearch(indexes, 0, nonZeroCount, index, out position);
         }
 
         /// <summary>
@@ -213,7 +213,7 @@ namespace Extreme.Mathematics.LinearAlgebra
         /// </summary>
         bool LookupIndex(int index, int startPosition, out int position)
         {
-            return DV.O(indexes,
+            return ArrayHelpers.BinarySearch(indexes,
                 startPosition, nonZeroCount - startPosition, index, out position);
         }
 
@@ -294,7 +294,7 @@ namespace Extreme.Mathematics.LinearAlgebra
         /// </summary>
         internal void Sort()
         {
-            DV.BB(indexes, data, 0, nonZeroCount);
+            ArrayHelpers.SortByKeys(indexes, data, 0, nonZeroCount);
         }
 
         /// <summary>
@@ -788,7 +788,7 @@ namespace Extreme.Mathematics.LinearAlgebra
             }
 
             // No guarantee that values are in the right order.
-            DV.BB(indexes, data, 0, nonZeroCount);
+            ArrayHelpers.SortByKeys(indexes, data, 0, nonZeroCount);
         }
 
         /// <summary>

@@ -87,7 +87,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         {
             // Copied to a local because a lambda inside a struct cannot capture this.
             Matrix<T> source = matrix;
-            return DV.O<Vector<T>>(Count, i => source.GetColumn(i));
+            return ArrayHelpers.Create<Vector<T>>(Count, i => source.GetColumn(i));
         }
 
         #endregion

@@ -239,7 +239,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
         /// </summary>
         private bool TryFindIndex(int rowIndex, int column, out int index)
         {
-            return DV.O(
+            return ArrayHelpers.BinarySearch(
                 rows,
                 pointerB[column],
                 pointerE[column] - pointerB[column],
@@ -2479,7 +2479,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                     rows[i] = permutation[rows[i]];
                 }
 
-                DV.BB<T>(rows, values, start, end - start);
+                ArrayHelpers.SortByKeys<T>(rows, values, start, end - start);
             }
 
             return this;
@@ -3429,7 +3429,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             // Restores ascending row order in each column after operations that write rows out of
             // order, which binary search needs.
             for (int column = 0; column < ColumnCount; column++)
-                DV.BB<T>(rows, values, pointerB[column], pointerE[column] - pointerB[column]);
+                ArrayHelpers.SortByKeys<T>(rows, values, pointerB[column], pointerE[column] - pointerB[column]);
         }
 
         /// <summary>
@@ -3474,7 +3474,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             public override T GetValue(int index)
             {
                 int position;
-                if (DV.O(matrix.rows, matrix.pointerB[column], matrix.pointerE[column] - matrix.pointerB[column], index, out position))
+                if (ArrayHelpers.BinarySearch(matrix.rows, matrix.pointerB[column], matrix.pointerE[column] - matrix.pointerB[column], index, out position))
                     return matrix.values[position];
                 else
                     return Operations<T>.Zero;
@@ -3488,7 +3488,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
             internal void DivideValue(int index, T divisor)
             {
                 int position;
-                if (DV.O(matrix.rows, matrix.pointerB[column], matrix.pointerE[column] - matrix.pointerB[column], index, out position))
+                if (ArrayHelpers.BinarySearch(matrix.rows, matrix.pointerB[column], matrix.pointerE[column] - matrix.pointerB[column], index, out position))
                     matrix.values[position] = Operations<T>.Divide.Invoke(matrix.values[position], divisor);
                 else if (Operations<T>.IsZero(divisor))
                     matrix.InsertEntry(default(T), index, column, position);
@@ -3587,7 +3587,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
                         rows[i] = permutation[rows[i]];
                 }
                 // A permutation breaks the ascending row order, so the column is resorted.
-                DV.BB<T>(rows, matrix.values, start, end - start);
+                ArrayHelpers.SortByKeys<T>(rows, matrix.values, start, end - start);
             }
 
             public override Vector<T> MultiplyInPlace(T factor)

@@ -107,7 +107,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			    return;
 
 			// Sort
-			DV.BB<T>(storedIndexes, storedValues, 0, storedIndexes.Length);
+			ArrayHelpers.SortByKeys<T>(storedIndexes, storedValues, 0, storedIndexes.Length);
 
 			// Aggregate
 			int numRemovals = 0;
@@ -159,12 +159,12 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
 		bool TryFind(int index, out int position)
 		{
-			return DV.O(storedIndexes, 0, storedCount, index, out position);
+			return ArrayHelpers.BinarySearch(storedIndexes, 0, storedCount, index, out position);
 		}
 
 		bool TryFind(int index, int startPosition, out int position)
 		{
-			return DV.O(storedIndexes, startPosition, storedCount - startPosition, index, out position);
+			return ArrayHelpers.BinarySearch(storedIndexes, startPosition, storedCount - startPosition, index, out position);
 		}
 
 		/// <summary>
@@ -242,7 +242,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 
 		internal void dok()
 		{
-			DV.BB<T>(storedIndexes, storedValues, 0, storedCount);
+			ArrayHelpers.SortByKeys<T>(storedIndexes, storedValues, 0, storedCount);
 		}
 
 		/// <summary>
@@ -767,7 +767,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 			}
 
 			// Permuting indexes breaks the sort order, so the entries are sorted again afterwards.
-			DV.BB<T>(storedIndexes, storedValues, 0, storedCount);
+			ArrayHelpers.SortByKeys<T>(storedIndexes, storedValues, 0, storedCount);
 
 		}
 
@@ -877,7 +877,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra
 				// Optimization
 			    return;
 
-			CoreImplementations<T>.SparseBlas.ScaleAndAddInPlace(this.storedCount, factor, this.storedValues, this.storedIndexes, DV.V<T>(y));
+			CoreImplementations<T>.SparseBlas.ScaleAndAddInPlace(this.storedCount, factor, this.storedValues, this.storedIndexes, ArrayHelpers.AsSlice<T>(y));
 		}
 
 		void JO<T>.DE(T[] y, T factor)

@@ -144,7 +144,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                             int index;
                             // Rows whose diagonal entry is not found in the column's index range
                             // contribute nothing.
-                            if (DV.O(aRows, aPointerB[row], aPointerE[row] - aPointerB[row], row, out index))
+                            if (ArrayHelpers.BinarySearch(aRows, aPointerB[row], aPointerE[row] - aPointerB[row], row, out index))
                                 CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(n, alpha * a[index], b.Row(row), c.Row(row));
                         }
                     }
@@ -369,7 +369,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                             int index;
                             // Entry i gets alpha*A[i, i]*x[i] only when a diagonal entry is found
                             // in column i. Otherwise y[i] keeps just its beta-scaled value.
-                            if (DV.O(aRows, aPointerB[i], aPointerE[i] - aPointerB[i], i, out index))
+                            if (ArrayHelpers.BinarySearch(aRows, aPointerB[i], aPointerE[i] - aPointerB[i], i, out index))
                                 y[i] += alpha * a[index] * x[i];
                         }
                     }
@@ -930,7 +930,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                             int index;
                             // A diagonal entry that is not found means that row of C keeps only
                             // its beta-scaled value.
-                            if (DV.O(aRows, aPointerB[row], aPointerE[row] - aPointerB[row], row, out index))
+                            if (ArrayHelpers.BinarySearch(aRows, aPointerB[row], aPointerE[row] - aPointerB[row], row, out index))
                                 CoreImplementations.LinearAlgebra.MultiplyAndAddInPlace(n, alpha * a[index], b.Row(row), c.Row(row));
                         }
                     }
@@ -1152,7 +1152,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                             // always ends as beta*y[i] plus any diagonal term.
                             y[i] = beta * y[i];
                             int index;
-                            if (DV.O(aRows, aPointerB[i], aPointerE[i] - aPointerB[i], i, out index))
+                            if (ArrayHelpers.BinarySearch(aRows, aPointerB[i], aPointerE[i] - aPointerB[i], i, out index))
                                 y[i] += alpha * a[index] * x[i];
                         }
                     }

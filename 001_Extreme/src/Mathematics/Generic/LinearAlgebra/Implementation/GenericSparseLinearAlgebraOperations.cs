@@ -277,7 +277,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                             // The search runs over column i's row indexes, from aPointerB[i] for
                             // aPointerE[i] - aPointerB[i] entries, and looks for row i. On
                             // success, iptr is used as the index into a for that entry.
-                            if (DV.O(aRows, aPointerB[i], aPointerE[i] - aPointerB[i], i, out iptr))
+                            if (ArrayHelpers.BinarySearch(aRows, aPointerB[i], aPointerE[i] - aPointerB[i], i, out iptr))
                                 implementation.MultiplyAndAddInPlace(n, Operations<T>.Multiply(alpha, a[iptr]), b.Column(i), c.Column(i));
                         }
                     }
@@ -842,7 +842,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                             int iptr;
                             // The search covers the entries of column i only, from aPointerB[i]
                             // for aPointerE[i] - aPointerB[i] entries.
-                            if (DV.O(aRows, aPointerB[i], aPointerE[i] - aPointerB[i], i, out iptr))
+                            if (ArrayHelpers.BinarySearch(aRows, aPointerB[i], aPointerE[i] - aPointerB[i], i, out iptr))
                                 y[i] = Operations<T>.Add(y[i], Operations<T>.Multiply(alpha, Operations<T>.Multiply(a[iptr], x[i])));
                         }
                     }
@@ -1996,7 +1996,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                         {
                             int iptr;
                             // The search covers the entries of column i only.
-                            if (DV.O(aRows, aPointerB[i], aPointerE[i] - aPointerB[i], i, out iptr))
+                            if (ArrayHelpers.BinarySearch(aRows, aPointerB[i], aPointerE[i] - aPointerB[i], i, out iptr))
                                 implementation.MultiplyAndAddInPlace(n, alpha* a[iptr], b.Column(i), c.Column(i));
                         }
                     }
@@ -2574,7 +2574,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
                             y[i] = beta * y[i];
                             int iptr;
                             // The search covers the entries of column i only.
-                            if (DV.O(aRows, aPointerB[i], aPointerE[i] - aPointerB[i], i, out iptr))
+                            if (ArrayHelpers.BinarySearch(aRows, aPointerB[i], aPointerE[i] - aPointerB[i], i, out iptr))
                                 y[i] += alpha * a[iptr] * x[i];
                         }
                     }

@@ -5,12 +5,12 @@ namespace Extreme
     /// <summary>
     /// Array helpers: arrays filled by a function, and a search in a sorted range.
     /// </summary>
-    internal static partial class DV
+    internal static partial class ArrayHelpers
     {
         /// <summary>
         /// A new array whose element i is <paramref name="initializer"/>(i).
         /// </summary>
-        public static T[] O<T>(int length, Func<int, T> initializer)
+        public static T[] Create<T>(int length, Func<int, T> initializer)
         {
             var result = new T[length];
             for (int i = 0; i < length; i++)
@@ -22,7 +22,7 @@ namespace Extreme
         /// A new array with <paramref name="map"/> applied to each element of
         /// <paramref name="values"/>.
         /// </summary>
-        public static U[] O<T, U>(T[] values, Func<T, U> map)
+        public static U[] Map<T, U>(T[] values, Func<T, U> map)
         {
             var result = new U[values.Length];
             for (int i = 0; i < values.Length; i++)
@@ -34,7 +34,7 @@ namespace Extreme
         /// Sorts keys[start .. start + length - 1] ascending and moves values[i] along with
         /// keys[i].
         /// </summary>
-        public static void BB<T>(int[] keys, T[] values, int start, int length)
+        public static void SortByKeys<T>(int[] keys, T[] values, int start, int length)
         {
             Array.Sort(keys, values, start, length);
         }
@@ -42,7 +42,7 @@ namespace Extreme
         /// <summary>
         /// The whole array as a slice from index 0 with stride 1.
         /// </summary>
-        public static Extreme.Collections.ArraySlice<T> V<T>(T[] values)
+        public static Extreme.Collections.ArraySlice<T> AsSlice<T>(T[] values)
         {
             return new Extreme.Collections.ArraySlice<T>(values);
         }
@@ -52,7 +52,7 @@ namespace Extreme
         /// values[start .. start + length - 1]. Returns whether it is there; the position is its
         /// index, or else the index where it would be inserted.
         /// </summary>
-        public static bool O(int[] values, int start, int length, int value, out int position)
+        public static bool BinarySearch(int[] values, int start, int length, int value, out int position)
         {
             int low = start;
             int high = start + length - 1;
