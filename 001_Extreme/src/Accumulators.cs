@@ -41,10 +41,10 @@ namespace Extreme
                 double delta = value - _value.Mean;
                 double deltaN = delta / n;
                 double term = delta * deltaN * (n - 1);
-                _value.AB += term * deltaN * deltaN * ((double)n * n - 3 * n + 3)
-                    + 6 * deltaN * deltaN * _value.V - 4 * deltaN * _value.Z;
-                _value.Z += term * deltaN * (n - 2) - 3 * deltaN * _value.V;
-                _value.V += term;
+                _value.M4 += term * deltaN * deltaN * ((double)n * n - 3 * n + 3)
+                    + 6 * deltaN * deltaN * _value.M2 - 4 * deltaN * _value.M3;
+                _value.M3 += term * deltaN * (n - 2) - 3 * deltaN * _value.M2;
+                _value.M2 += term;
                 _value.Mean += deltaN;
                 _value.n = n;
             }
@@ -58,10 +58,10 @@ namespace Extreme
                 double delta = value - mean;
                 double deltaN = delta / n;
                 double term = delta * deltaN * (n - 1);
-                _value.V -= term;
-                _value.Z -= term * deltaN * (n - 2) - 3 * deltaN * _value.V;
-                _value.AB -= term * deltaN * deltaN * ((double)n * n - 3 * n + 3)
-                    + 6 * deltaN * deltaN * _value.V - 4 * deltaN * _value.Z;
+                _value.M2 -= term;
+                _value.M3 -= term * deltaN * (n - 2) - 3 * deltaN * _value.M2;
+                _value.M4 -= term * deltaN * deltaN * ((double)n * n - 3 * n + 3)
+                    + 6 * deltaN * deltaN * _value.M2 - 4 * deltaN * _value.M3;
                 _value.Mean = mean;
                 _value.n = n - 1;
             }

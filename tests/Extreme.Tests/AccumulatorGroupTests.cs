@@ -26,14 +26,14 @@ namespace Extreme.Tests
             acc.Reset();
             foreach (var x in new double[] { 1, 2, 3, 10 }) acc.Add(x);
             Assert.Equal(4, acc.CurrentValue.n);
-            Assert.Equal(50.0, acc.CurrentValue.V, 9);
-            Assert.Equal(180.0, acc.CurrentValue.Z, 9);
-            Assert.Equal(1394.0, acc.CurrentValue.AB, 9);
+            Assert.Equal(50.0, acc.CurrentValue.M2, 9);
+            Assert.Equal(180.0, acc.CurrentValue.M3, 9);
+            Assert.Equal(1394.0, acc.CurrentValue.M4, 9);
             // {1, 2, 3}: deviations -1, 0, 1.
             acc.Remove(10);
-            Assert.Equal(2.0, acc.CurrentValue.V, 9);
-            Assert.Equal(0.0, acc.CurrentValue.Z, 9);
-            Assert.Equal(2.0, acc.CurrentValue.AB, 9);
+            Assert.Equal(2.0, acc.CurrentValue.M2, 9);
+            Assert.Equal(0.0, acc.CurrentValue.M3, 9);
+            Assert.Equal(2.0, acc.CurrentValue.M4, 9);
         }
     }
 }

@@ -1278,7 +1278,7 @@ namespace Extreme.Collections
                             // each build one, but they are equivalent, so whichever is stored last
                             // is used.
                             Func<RunningMoments<double>, double> f =
-                                a => a.Z*Math.Sqrt(a.O/Elementary.Pow(a.V, 3));
+                                a => a.M3*Math.Sqrt(a.Count/Elementary.Pow(a.M2, 3));
                             _fv1 = f;
                         }
                         // Integer input is handled by wrapping the double-based accumulator, so
@@ -1290,7 +1290,7 @@ namespace Extreme.Collections
                         if (_fv3 == null)
                         {
                             Func<RunningMoments<double>, double> f =
-                                a => a.Z*Math.Sqrt(a.O/Elementary.Pow(a.V, 3));
+                                a => a.M3*Math.Sqrt(a.Count/Elementary.Pow(a.M2, 3));
                             _fv3 = f;
                         }
                         aggregator = new DelegateAggregator<double, double, RunningMoments<double>,
@@ -1329,7 +1329,7 @@ namespace Extreme.Collections
                             // The formula subtracts 3 at the end, so data for which the ratio
                             // O*AB/V^2 equals 3 yields 0.
                             Func<RunningMoments<double>, double> f =
-                                a => a.O*a.AB/(a.V*a.V) - 3;
+                                a => a.Count*a.M4/(a.M2*a.M2) - 3;
                             _fv1 = f;
                         }
                         // As with skewness, integers reuse the double accumulator through a
@@ -1341,7 +1341,7 @@ namespace Extreme.Collections
                         if (_fv3 == null)
                         {
                             Func<RunningMoments<double>, double> f =
-                                a => a.O*a.AB/(a.V*a.V) - 3;
+                                a => a.Count*a.M4/(a.M2*a.M2) - 3;
                             _fv3 = f;
                         }
                         aggregator = new DelegateAggregator<double, double, RunningMoments<double>,
