@@ -28,7 +28,7 @@ namespace Extreme
                 return;
             }
             if (n == 0) return;
-            GenericLapackRoutines<A>.V(uplo, MatrixDiagonal.NonUnitDiagonal, n, a, out info);
+            GenericLapackRoutines<A>.Trtri(uplo, MatrixDiagonal.NonUnitDiagonal, n, a, out info);
             if (info > 0) return;
             Lauum(uplo, n, a, out info);
         }

@@ -12,7 +12,7 @@ namespace Extreme
 		/// positive-definite A. On return rhs holds X. info is 0 on success, or minus the position
 		/// of the first bad argument.
 		/// </summary>
-		public static void O(MatrixTriangle storedTriangle, int order, int rightHandSides, Array2D<Complex<A>> factor, Array2D<Complex<A>> rhs, out int info)
+		public static void Potrs(MatrixTriangle storedTriangle, int order, int rightHandSides, Array2D<Complex<A>> factor, Array2D<Complex<A>> rhs, out int info)
 		{
 			int factorLeadingDimension = factor.LeadingDimension;
 			int rhsLeadingDimension = rhs.LeadingDimension;

@@ -290,7 +290,7 @@ namespace Extreme
         /// This is the blocked triangular inversion. It falls back to the unblocked routine when
         /// the tuned block size is 1 or covers the whole matrix.
         /// </summary>
-        public static void V(MatrixTriangle triangle, MatrixDiagonal diagonal, int order, Array2D<Complex<A>> matrix, out int info) 
+        public static void Trtri(MatrixTriangle triangle, MatrixDiagonal diagonal, int order, Array2D<Complex<A>> matrix, out int info) 
         {
             info = 0;
             Mathematics.Implementation.LinearAlgebraOperations<A, Complex<A>> blas = CoreImplementations<A>.Blas; 

@@ -1167,7 +1167,7 @@ namespace Extreme
             }
             if (query || n == 0) return;
             // Invert U; a singular U leaves info > 0 and nothing more is done.
-            V(MatrixTriangle.Upper, MatrixDiagonal.NonUnitDiagonal, n, a, out info);
+            Trtri(MatrixTriangle.Upper, MatrixDiagonal.NonUnitDiagonal, n, a, out info);
             if (info > 0) return;
             int nbmin = 2;
             int ldwork = n;
@@ -1670,7 +1670,7 @@ namespace Extreme
 			}
 
 			// Invert the triangular Cholesky factor U or L.
-			V(uplo, MatrixDiagonal.NonUnitDiagonal, n, a, out info);
+			Trtri(uplo, MatrixDiagonal.NonUnitDiagonal, n, a, out info);
 			// A positive info means the triangular factor has a zero diagonal entry, so A is
 			// singular and the product step is skipped.
 			if (info > 0)

@@ -336,7 +336,7 @@ namespace Extreme {
         /// order * blockSize, in work[0] and returns. A positive info is the first zero pivot
         /// column, counted across all panels.
         /// </summary>
-        public static void O(Extreme.Mathematics.MatrixTriangle storedTriangle, int order, Extreme.Collections.Array2D<Extreme.Mathematics.Complex<A>> matrix, Extreme.Collections.Array1D<int> pivots, Extreme.Collections.Array1D<Extreme.Mathematics.Complex<A>> work, int workLength, out int info) {
+        public static void Hetrf(Extreme.Mathematics.MatrixTriangle storedTriangle, int order, Extreme.Collections.Array2D<Extreme.Mathematics.Complex<A>> matrix, Extreme.Collections.Array1D<int> pivots, Extreme.Collections.Array1D<Extreme.Mathematics.Complex<A>> work, int workLength, out int info) {
             info = 0;
             int blockInfo;
             int blockCount;

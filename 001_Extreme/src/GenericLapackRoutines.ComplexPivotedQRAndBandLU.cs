@@ -237,7 +237,7 @@ internal partial class GenericLapackRoutines<A>
     /// Estimates the reciprocal of the condition number of a complex band matrix
     /// from its LU factorization.
     /// </summary>
-    public static void O(MatrixNorm norm, int n, int kl, int ku, Array2D<Complex<A>> ab, Array1D<int> ipiv,
+    public static void Gbcon(MatrixNorm norm, int n, int kl, int ku, Array2D<Complex<A>> ab, Array1D<int> ipiv,
         A anorm, out A rcond, Array1D<Complex<A>> work, Array1D<A> rwork, out int info)
     {
         rcond = Operations<A>.Zero;

@@ -76,7 +76,7 @@ namespace Extreme
         /// DTRTRI: inverts the uplo triangle of a in place. info &gt; 0 is the one-based index of
         /// a zero diagonal entry, in which case a is left unchanged.
         /// </summary>
-        public static void V(MatrixTriangle uplo, MatrixDiagonal diag, int n, Array2D<A> a, out int info)
+        public static void Trtri(MatrixTriangle uplo, MatrixDiagonal diag, int n, Array2D<A> a, out int info)
         {
             var blas = Mathematics.Generic.CoreImplementations<A>.Blas;
             bool upper = uplo == MatrixTriangle.Upper;

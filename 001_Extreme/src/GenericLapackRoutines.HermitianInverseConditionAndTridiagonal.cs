@@ -22,7 +22,7 @@ namespace Extreme
         /// <param name="work">Dimension(N).</param>
         /// <param name="info">= 0:  successful exit.</param>
         /// <remarks>Reference: http://www.netlib.org/lapack/lapack-3.1.1/SRC/zhetri.f</remarks>
-        public static void O(MatrixTriangle triangle, int n,
+        public static void Hetri(MatrixTriangle triangle, int n,
             Array2D<Complex<A>> a, Array1D<int> ipiv, Array1D<Complex<A>> work, out int info)
         {
             info = 0;
@@ -309,7 +309,7 @@ namespace Extreme
         /// <param name="work">Dimension (2*N).</param>
         /// <param name="info">= 0:  successful exit.</param>
         /// <remarks>Reference: http://www.netlib.org/lapack/lapack-3.1.1/SRC/zhecon.f</remarks>
-        public static void O(MatrixTriangle triangle, int n,
+        public static void Hecon(MatrixTriangle triangle, int n,
             Array2D<Complex<A>> a, Array1D<int> ipiv, A anorm, out A rcond, Array1D<Complex<A>> work, out int info)
         {
             rcond = Operations<A>.Zero;

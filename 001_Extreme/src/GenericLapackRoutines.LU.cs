@@ -146,7 +146,7 @@ namespace Extreme
                 return;
             }
             if (query || n == 0) return;
-            GenericLapackRoutines<A>.V(MatrixTriangle.Upper, MatrixDiagonal.NonUnitDiagonal, n, a, out info);
+            GenericLapackRoutines<A>.Trtri(MatrixTriangle.Upper, MatrixDiagonal.NonUnitDiagonal, n, a, out info);
             if (info > 0) return;
             int nbmin = 2, ldwork = n, iws;
             if (nb > 1 && nb < n)

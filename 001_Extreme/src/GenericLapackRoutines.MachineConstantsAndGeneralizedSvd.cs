@@ -255,7 +255,7 @@ namespace Extreme
     /// pivots in ipiv. A negative info names the argument that failed the check, and the routine
     /// returns without touching b.
     /// </summary>
-    public static void AB(TransposeOperation trans, int n, int kl, int ku, int nrhs, Array2D<A> ab, Array1D<int> ipiv, Array2D<A> b, out int info)
+    public static void Gbtrs(TransposeOperation trans, int n, int kl, int ku, int nrhs, Array2D<A> ab, Array1D<int> ipiv, Array2D<A> b, out int info)
     {
       info = 0;
       bool lnoti = false;

@@ -17,7 +17,7 @@ namespace Extreme
         /// <summary>
         /// Managed implementation of the blocked symmetric indefinite factorization.
         /// </summary>
-        public static void O(MatrixTriangle triangle, int order, Array2D<A> matrix, Array1D<int> pivots, Array1D<A> work, int workLength,
+        public static void Sytrf(MatrixTriangle triangle, int order, Array2D<A> matrix, Array1D<int> pivots, Array1D<A> work, int workLength,
             out int info)
         {
             info = 0;
@@ -151,7 +151,7 @@ namespace Extreme
         /// <summary>
         /// Managed implementation of the solve using a symmetric indefinite factorization.
         /// </summary>
-        public static void V(MatrixTriangle triangle, int order, int rhsCount, Array2D<A> factor, Array1D<int> pivots,
+        public static void Sytrs(MatrixTriangle triangle, int order, int rhsCount, Array2D<A> factor, Array1D<int> pivots,
             Array2D<A> rhs, out int info)
         {
             info = 0;
@@ -369,7 +369,7 @@ namespace Extreme
         /// <summary>
         /// Managed implementation of the inverse using a symmetric indefinite factorization.
         /// </summary>
-        public static void O(MatrixTriangle triangle, int order, Array2D<A> matrix, Array1D<int> pivots, Array1D<A> work,
+        public static void Sytri(MatrixTriangle triangle, int order, Array2D<A> matrix, Array1D<int> pivots, Array1D<A> work,
             out int info)
         {
             info = 0;

@@ -14,7 +14,7 @@ internal partial class GenericLapackRoutines<A>{
 /// L*D*L**T, given Anorm, the 1-norm of the original matrix. Rcond is zero when D has a zero 1x1
 /// pivot or Anorm is not positive, and one when N is zero.
 /// </summary>
-public static void O(MatrixTriangle Uplo, int N,Array2D<A> Matrix,Array1D<int> Ipiv,A Anorm,out A Rcond,Array1D<A> Work,Array1D<int> IWork,out int Info){int J,Kstep;
+public static void Sycon(MatrixTriangle Uplo, int N,Array2D<A> Matrix,Array1D<int> Ipiv,A Anorm,out A Rcond,Array1D<A> Work,Array1D<int> IWork,out int Info){int J,Kstep;
 	A Akm1k;      Array1D<int> Isave=new Array1D<int>(3);Int32 LDA=Matrix.LeadingDimension; Rcond=Operations<A>.Zero;Info = 0;
         bool Upper=Uplo==MatrixTriangle.Upper;bool Valid=Upper || Uplo==MatrixTriangle.Lower; if (!Valid)Info=-1;else if (N<0)Info=-2;else if (LDA<Math.Max(1,N))Info=-4; else if(Operations<A>.LessThan.Invoke(Anorm,Operations<A>.Zero))Info=-6;if(Info!=0){CoreImplementations<A>.Blas.XERBLA("DSYCON",-Info);return;}else{
       // Quick return if possible
@@ -23,7 +23,7 @@ public static void O(MatrixTriangle Uplo, int N,Array2D<A> Matrix,Array1D<int> I
       if(Upper){for(J=N-1;J>=0;J--){if (Ipiv[J] > 0 && Operations<A>.EqualTo.Invoke(Matrix[J,J], Operations<A>.Zero))return;}}
       else{for(J=0; J<N; J++){if(Ipiv[J]>0 && Operations<A>.EqualTo.Invoke(Matrix[J,J], Operations<A>.Zero))return;}}
       // Estimate the 1-norm of the inverse
-      Kstep=0;Akm1k=Operations<A>.Zero;while(true){GenericLapackRoutines<A>.O(N, Work.From(N), Work, IWork, ref Akm1k, ref Kstep, Isave); if(Kstep==0) break;GenericLapackRoutines<A>.V(Uplo, N, 1, Matrix, Ipiv, Work.AsArray2DFrom(0, N), out Info); }if (Operations<A>.NotEqualTo.Invoke(Akm1k,Operations<A>.Zero))Rcond = Operations<A>.Divide.Invoke(Operations<A>.Divide.Invoke(Operations<A>.One,Akm1k),Anorm);}}
+      Kstep=0;Akm1k=Operations<A>.Zero;while(true){GenericLapackRoutines<A>.O(N, Work.From(N), Work, IWork, ref Akm1k, ref Kstep, Isave); if(Kstep==0) break;GenericLapackRoutines<A>.Sytrs(Uplo, N, 1, Matrix, Ipiv, Work.AsArray2DFrom(0, N), out Info); }if (Operations<A>.NotEqualTo.Invoke(Akm1k,Operations<A>.Zero))Rcond = Operations<A>.Divide.Invoke(Operations<A>.Divide.Invoke(Operations<A>.One,Akm1k),Anorm);}}
                 /// <summary>
                 /// Unblocked reduction of a symmetric matrix to tridiagonal form by N-1 Householder
                 /// reflectors; D receives the diagonal, E the off-diagonal, Tau the reflector
@@ -105,7 +105,7 @@ public static void O(MatrixTriangle Uplo, int N,Array2D<A> Matrix,Array1D<int> I
                 /// for eigenvalues only, or 6N+2N^2+1 (with IWork 5N+3) for vectors; for example
                 /// N=10 needs 261 and 53.
                 /// </summary>
-                public static void O(Char Jobz,MatrixTriangle Uplo,Int32 N,Array2D<A> Matrix,Array1D<A> Wk,Array1D<A> Work,Int32 Lwork,Array1D<Int32> IWork,Int32 Liwork, out Int32 Info){bool Wantz=false;bool Lquery=false;bool Lower=false;Int32 Lopt=0;Int32 Lwmin=0;Int32 Liopt=0;Int32 Liwmin=0;Int32 Iscale=0;Int32 Iinfo=0;
+                public static void Syevd(Char Jobz,MatrixTriangle Uplo,Int32 N,Array2D<A> Matrix,Array1D<A> Wk,Array1D<A> Work,Int32 Lwork,Array1D<Int32> IWork,Int32 Liwork, out Int32 Info){bool Wantz=false;bool Lquery=false;bool Lower=false;Int32 Lopt=0;Int32 Lwmin=0;Int32 Liopt=0;Int32 Liwmin=0;Int32 Iscale=0;Int32 Iinfo=0;
    Int32 Inde=0;Int32 Indtau=0;Int32 Indwrk=0;Int32 Llwork=0;Int32 Indwk2=0;Int32 Llwrk2=0;A SafMin=Operations<A>.Zero;A Eps=Operations<A>.Zero;A SmLnm=Operations<A>.Zero;A BgNrm=Operations<A>.Zero;A Anrm=Operations<A>.Zero;A RMax=Operations<A>.Zero;A RMin=Operations<A>.Zero;A Sigma=Operations<A>.Zero;Int32 LDA=Matrix.LeadingDimension;Wantz=((Jobz=='V'));Lower=(Uplo==MatrixTriangle.Lower); Lquery = (Lwork == -1 || Liwork == -1);Info = 0; if (!(Wantz || (Jobz=='N'))) Info=-1; else if (!(Lower || Uplo==MatrixTriangle.Upper)) Info=-2;else if (N<0) Info=-3; else  if (LDA<Math.Max(1,N)) Info=-5;if (Info==0){if (N<=1){ Liwmin = 1;Lwmin = 1;Lopt = Lwmin;Liopt = Liwmin;}else{if (Wantz){ Liwmin =5* N+3;Lwmin=6*N+2* (int)Elementary.Pow(N,2)+1;}else  { Liwmin = 1; Lwmin = 2*N+1;}Lopt = Math.Max(Lwmin,2*N+GenericLapackRoutines<A>.Ilaenv(1,     "DSYTRD", (ManagedLapack.ToLapackChar(Uplo)).ToString(), N, -1 , -1 ,-1));Liopt = Liwmin;}Work[0] = Operations<A>.FromInt32.Invoke(( Lopt ));IWork[0] = Liopt;if (Lwork < Lwmin && !(Lquery)) Info = -8;else if (Liwork < Liwmin && !(Lquery)) Info = -10;}if (Info!=0){CoreImplementations<A>.Blas.XERBLA("DSYEVD",-Info);return;}else if (Lquery)return;else{// Quick return if possible
          if(N==0)return;
       // A 1x1 matrix is its own eigenvalue, and its eigenvector is simply one.

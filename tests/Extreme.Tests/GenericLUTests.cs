@@ -109,7 +109,7 @@ namespace Extreme.Tests
             Assert.Equal(0, info);
             Assert.Equal(2, ipiv[0]);
             var b = new Array2D<double>(new double[] { 3, 12, 13 }, 0, 3);
-            GenericLapackRoutines<double>.AB(TransposeOperation.None, 3, 1, 1, 1, ab, ipiv, b, out info);
+            GenericLapackRoutines<double>.Gbtrs(TransposeOperation.None, 3, 1, 1, 1, ab, ipiv, b, out info);
             for (int i = 0; i < 3; i++) Assert.Equal(1.0, b[i, 0], 12);
         }
 

@@ -50,7 +50,7 @@ namespace Extreme.Tests
                 0, 0, 1, 0 }, 0, 4);
             var ipiv = new Array1D<int>(3);
             GenericLapackRoutines<double>.Z(3, 3, 1, 1, ab, ipiv, out int info);
-            GenericLapackRoutines<double>.O(MatrixNorm.OneNorm, 3, 1, 1, ab, ipiv, 4.0, out double rcond,
+            GenericLapackRoutines<double>.Gbcon(MatrixNorm.OneNorm, 3, 1, 1, ab, ipiv, 4.0, out double rcond,
                 new Array1D<C>(6), new Array1D<double>(3), out info);
             Assert.Equal(0, info);
             Assert.Equal(0.25, rcond, 12);
@@ -103,11 +103,11 @@ namespace Extreme.Tests
             {
                 var a = new Array2D<double>(new double[] { 0, 1, 2, 1, 0, 3, 2, 3, 0 }, 0, 3);
                 var ipiv = new Array1D<int>(3);
-                GenericLapackRoutines<double>.O(triangle, 3, a, ipiv, new Array1D<double>(3 * 64), 3 * 64, out int info);
+                GenericLapackRoutines<double>.Sytrf(triangle, 3, a, ipiv, new Array1D<double>(3 * 64), 3 * 64, out int info);
                 Assert.Equal(0, info);
                 Assert.True(ipiv[0] < 0 || ipiv[1] < 0 || ipiv[2] < 0);
                 var b = new Array2D<double>(new double[] { 3, 4, 5 }, 0, 3);
-                GenericLapackRoutines<double>.V(triangle, 3, 1, a, ipiv, b, out info);
+                GenericLapackRoutines<double>.Sytrs(triangle, 3, 1, a, ipiv, b, out info);
                 for (int i = 0; i < 3; i++)
                     Assert.Equal(1.0, b[i, 0], 12);
             }
@@ -132,9 +132,9 @@ namespace Extreme.Tests
                         b[i, 0] += a[i, j];
                     }
                 var ipiv = new Array1D<int>(n);
-                GenericLapackRoutines<double>.O(triangle, n, a, ipiv, new Array1D<double>(n * 64), n * 64, out int info);
+                GenericLapackRoutines<double>.Sytrf(triangle, n, a, ipiv, new Array1D<double>(n * 64), n * 64, out int info);
                 Assert.Equal(0, info);
-                GenericLapackRoutines<double>.V(triangle, n, 1, a, ipiv, b, out info);
+                GenericLapackRoutines<double>.Sytrs(triangle, n, 1, a, ipiv, b, out info);
                 for (int i = 0; i < n; i++)
                     Assert.Equal(1.0, b[i, 0], 10);
             }
@@ -201,7 +201,7 @@ namespace Extreme.Tests
             }
             var w = new Array1D<double>(n);
             int lwork = 1 + 6 * n + 2 * n * n, liwork = 3 + 5 * n;
-            GenericLapackRoutines<double>.O('V', MatrixTriangle.Lower, n, a, w, new Array1D<double>(lwork), lwork, new Array1D<int>(liwork), liwork, out int info);
+            GenericLapackRoutines<double>.Syevd('V', MatrixTriangle.Lower, n, a, w, new Array1D<double>(lwork), lwork, new Array1D<int>(liwork), liwork, out int info);
             Assert.Equal(0, info);
             for (int k = 1; k <= n; k++)
                 Assert.Equal(2 + 2 * System.Math.Cos((n + 1 - k) * System.Math.PI / (n + 1)), w[k - 1], 12);
@@ -217,8 +217,8 @@ namespace Extreme.Tests
             // A = diag(2, -4, 1): |A|_1 = 4 and |inv(A)|_1 = 1, so rcond = 1/4.
             var a = new Array2D<double>(new double[] { 2, 0, 0, 0, -4, 0, 0, 0, 1 }, 0, 3);
             var ipiv = new Array1D<int>(3);
-            GenericLapackRoutines<double>.O(MatrixTriangle.Upper, 3, a, ipiv, new Array1D<double>(3 * 64), 3 * 64, out int info);
-            GenericLapackRoutines<double>.O(MatrixTriangle.Upper, 3, a, ipiv, 4.0, out double rcond, new Array1D<double>(6), new Array1D<int>(3), out info);
+            GenericLapackRoutines<double>.Sytrf(MatrixTriangle.Upper, 3, a, ipiv, new Array1D<double>(3 * 64), 3 * 64, out int info);
+            GenericLapackRoutines<double>.Sycon(MatrixTriangle.Upper, 3, a, ipiv, 4.0, out double rcond, new Array1D<double>(6), new Array1D<int>(3), out info);
             Assert.Equal(0, info);
             Assert.Equal(0.25, rcond, 12);
         }
@@ -376,7 +376,7 @@ namespace Extreme.Tests
                         b[i, 0] += value;
                     }
                 var ipiv = new Array1D<int>(n);
-                GenericLapackRoutines<double>.O(triangle, n, a, ipiv, new Array1D<C>(n * 64), n * 64, out int info);
+                GenericLapackRoutines<double>.Hetrf(triangle, n, a, ipiv, new Array1D<C>(n * 64), n * 64, out int info);
                 Assert.Equal(0, info);
                 GenericLapackRoutines<double>.Hetrs(triangle, n, 1, a, ipiv, b, out info);
                 for (int i = 0; i < n; i++)

@@ -94,7 +94,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 
 		public override void TriangularInvert(MatrixTriangle storageTriangle, MatrixDiagonal diag, int n, Array2D<Complex<T>> a, out int info)
 		{
-			GenericLapackRoutines<T>.V(storageTriangle, diag, n, a, out info);
+			GenericLapackRoutines<T>.Trtri(storageTriangle, diag, n, a, out info);
 		}
 
 		public override void TriangularEstimateCondition(MatrixNorm norm, MatrixTriangle storageTriangle, MatrixDiagonal diag, int n, Array2D<Complex<T>> a, out T rcond, out int info)
@@ -116,7 +116,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 
 		public override void CholeskySolve(MatrixTriangle storageTriangle, int n, int nrhs, Array2D<Complex<T>> a, Array2D<Complex<T>> b, out int info)
 		{
-			GenericLapackRoutines<T>.O(storageTriangle, n, nrhs, a, b, out info);
+			GenericLapackRoutines<T>.Potrs(storageTriangle, n, nrhs, a, b, out info);
 		}
 
 		public override void CholeskyEstimateCondition(MatrixTriangle storageTriangle, int n, Array2D<Complex<T>> a, T aNorm, out T rcond, out int info)
@@ -131,7 +131,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			int blockSize = GenericLapackRoutines<T>.Ilaenv(1, "ZHETRF", ManagedLapack.ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1);
 			int lwork = n * blockSize;
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(lwork);
-			GenericLapackRoutines<T>.O(storageTriangle, n, a, ipiv, work, lwork, out info);
+			GenericLapackRoutines<T>.Hetrf(storageTriangle, n, a, ipiv, work, lwork, out info);
 		}
 
 		public override void HermitianSolve(MatrixTriangle storageTriangle, int n, int nrhs, Array2D<Complex<T>> a, Array1D<int> ipiv, Array2D<Complex<T>> b, out int info)
@@ -142,13 +142,13 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 		public override void HermitianInvert(MatrixTriangle storageTriangle, int n, Array2D<Complex<T>> a, Array1D<int> ipiv, out int info)
 		{
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(n);
-			GenericLapackRoutines<T>.O(storageTriangle, n, a, ipiv, work, out info);
+			GenericLapackRoutines<T>.Hetri(storageTriangle, n, a, ipiv, work, out info);
 		}
 
 		public override void HermitianEstimateCondition(MatrixTriangle storageTriangle, int n, Array2D<Complex<T>> a, Array1D<int> ipiv, T anorm, out T rcond, out int info)
 		{
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(2 * n);
-			GenericLapackRoutines<T>.O(storageTriangle, n, a, ipiv, anorm, out rcond, work, out info);
+			GenericLapackRoutines<T>.Hecon(storageTriangle, n, a, ipiv, anorm, out rcond, work, out info);
 		}
 
 		public override void SingularValueDecompose(char jobz, int m, int n, Array2D<Complex<T>> a, Array1D<T> s, Array2D<Complex<T>> u, Array2D<Complex<T>> vt, out int info)
@@ -216,7 +216,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 		{
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(2 * n);
 			Array1D<T> rwork = new Array1D<T>(n);
-			GenericLapackRoutines<T>.O(norm, n, kl, ku, ab, ipiv, anorm, out rcond, work, rwork, out info);
+			GenericLapackRoutines<T>.Gbcon(norm, n, kl, ku, ab, ipiv, anorm, out rcond, work, rwork, out info);
 		}
 
 		public override void BandCholeskyDecompose(MatrixTriangle uplo, int n, int kd, Array2D<Complex<T>> ab, out int info)
@@ -365,25 +365,25 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			int blockSize = GenericLapackRoutines<T>.Ilaenv(1, "DSYTRF", ManagedLapack.ToLapackChar(storageTriangle).ToString(), n, -1, -1, -1);
 			int lwork = n * blockSize;
 			Array1D<T> work = new Array1D<T>(lwork);
-			GenericLapackRoutines<T>.O(storageTriangle, n, a, ipiv, work, lwork, out info);
+			GenericLapackRoutines<T>.Sytrf(storageTriangle, n, a, ipiv, work, lwork, out info);
 		}
 
 		public override void SymmetricSolve(MatrixTriangle storageTriangle, int n, int nrhs, Array2D<T> a, Array1D<int> ipiv, Array2D<T> b, out int info)
 		{
-			GenericLapackRoutines<T>.V(storageTriangle, n, nrhs, a, ipiv, b, out info);
+			GenericLapackRoutines<T>.Sytrs(storageTriangle, n, nrhs, a, ipiv, b, out info);
 		}
 
 		public override void SymmetricInvert(MatrixTriangle storageTriangle, int n, Array2D<T> a, Array1D<int> ipiv, out int info)
 		{
 			Array1D<T> work = new Array1D<T>(n);
-			GenericLapackRoutines<T>.O(storageTriangle, n, a, ipiv, work, out info);
+			GenericLapackRoutines<T>.Sytri(storageTriangle, n, a, ipiv, work, out info);
 		}
 
 		public override void SymmetricEstimateCondition(MatrixTriangle storageTriangle, int n, Array2D<T> a, Array1D<int> ipiv, T anorm, out T rcond, out int info)
 		{
 			Array1D<T> work = new Array1D<T>(2 * n);
 			Array1D<int> iwork = new Array1D<int>(n);
-			GenericLapackRoutines<T>.O(storageTriangle, n, a, ipiv, anorm, out rcond, work, iwork, out info);
+			GenericLapackRoutines<T>.Sycon(storageTriangle, n, a, ipiv, anorm, out rcond, work, iwork, out info);
 		}
 
 		public override void TriangularInvert(MatrixTriangle storageTriangle, MatrixDiagonal diag, int n, Array2D<T> a, out int info)
@@ -393,7 +393,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)n * n * n))
 				nativeOperations.TriangularInvert(storageTriangle, diag, n, a, out info);
 			else
-				GenericLapackRoutines<T>.V(storageTriangle, diag, n, a, out info);
+				GenericLapackRoutines<T>.Trtri(storageTriangle, diag, n, a, out info);
 		}
 
 		public override void TriangularSolve(MatrixTriangle storageTriangle, TransposeOperation trans, MatrixDiagonal diag, int n, int nrhs, Array2D<T> a, Array2D<T> b, out int info)
@@ -491,7 +491,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			if (UseNative((long)n * nrhs * (kl + ku)))
 				nativeOperations.BandLUSolve(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
 			else
-				GenericLapackRoutines<T>.AB(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
+				GenericLapackRoutines<T>.Gbtrs(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
 		}
 
 		public override void BandLUEstimateCondition(MatrixNorm norm, int n, int kl, int ku, Array2D<T> ab, Array1D<int> ipiv, T anorm, out T rcond, out int info)
@@ -574,7 +574,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			}
 			Array1D<int> iwork = new Array1D<int>(liwork);
 			Array1D<T> work = new Array1D<T>(lwork);
-			GenericLapackRoutines<T>.O(jobz, storageTriangle, n, a, w, work, lwork, iwork, liwork, out info);
+			GenericLapackRoutines<T>.Syevd(jobz, storageTriangle, n, a, w, work, lwork, iwork, liwork, out info);
 		}
 
 		public override void EigenvalueDecompose(char jobvl, char jobvr, int n, Array2D<T> a, Array1D<T> wr, Array1D<T> wi, Array2D<T> vl, Array2D<T> vr, out int info)
