@@ -289,7 +289,7 @@ namespace Extreme
 		/// <param name="work">A work vector.</param>
 		/// <param name="iwork">A work vector.</param>
 		/// <param name="innerInfo">Returns 0 if successful or the parameter that is invalid.</param>
-        public static void O(MatrixNorm norm, int n, int kl, int ku, Array2D<double> a, Array1D<int> ipiv, double anorm, out double rcond, 
+        public static void Dgbcon(MatrixNorm norm, int n, int kl, int ku, Array2D<double> a, Array1D<int> ipiv, double anorm, out double rcond, 
             Array1D<double> work, Array1D<int> iwork, out int innerInfo)
 		{
 			// rcond is assigned first because it is an out parameter, and every early return,
@@ -612,7 +612,7 @@ namespace Extreme
 		/// indicating that the factorization was completed; however, U(j+1,j+1)
 		/// is exactly zero. Division by zero might follow.
 		/// </param>
-        public static void BB(int m, int n, int kl, int ku, Array2D<double> a, Array1D<int> ipiv, out int innerInfo)
+        public static void Dgbtrf(int m, int n, int kl, int ku, Array2D<double> a, Array1D<int> ipiv, out int innerInfo)
 		{
 			innerInfo = 0;
 
@@ -958,7 +958,7 @@ namespace Extreme
 		/// <param name="b">On entry, contains the <c>n</c>-by-<c>nrhs</c> right-hand side
 		/// matrix <c>B</c>. On exit, the solution matrix <c>X</c>.</param>
 		/// <param name="innerInfo">Returns 0 if successful or the index of the invalid parameter.</param>
-        public static void AB(TransposeOperation trans, int n, int kl, int ku, int nrhs, Array2D<double> a, Array1D<int> ipiv, 
+        public static void Dgbtrs(TransposeOperation trans, int n, int kl, int ku, int nrhs, Array2D<double> a, Array1D<int> ipiv, 
             Array2D<double> b, out int innerInfo)
 		{
 			innerInfo = 0;

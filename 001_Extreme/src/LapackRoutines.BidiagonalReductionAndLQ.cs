@@ -5,7 +5,7 @@ namespace Extreme {
         /// DGEQP3 computes a QR factorization with column pivoting of a
         ///  matrix A:  A*P = Q*R  using Level 3 BLAS.
         /// </summary>
-        public static void O(int m, int n, Extreme.Collections.Array2D<double> a,
+        public static void Dgeqp3(int m, int n, Extreme.Collections.Array2D<double> a,
             Extreme.Collections.Array1D<int> jpvt, Extreme.Collections.Array1D<double> tau,
             Extreme.Collections.Array1D<double> work, int lwork, out int info) {
             info = 0;
@@ -115,7 +115,7 @@ namespace Extreme {
                 //*        remaining columns.
                 //*
                 na = System.Math.Min(m, nfxd + 1);
-                V(m, na, a, tau, work, lwork, out info);
+                Dgeqrf(m, na, a, tau, work, lwork, out info);
                 // work[0] is reported back by the callee, so the final value returned is the
                 // largest workspace any stage wanted.
                 iws = System.Math.Max(iws, (int)work[0]);

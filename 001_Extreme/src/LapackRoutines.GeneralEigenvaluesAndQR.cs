@@ -552,7 +552,7 @@ namespace Extreme
         /// Computes the eigenvalues and, optionally, the left and right eigenvectors
         /// of a general matrix (DGEEV).
         /// </summary>
-        public static void Z(char jobvl, char jobvr, int n, Array2D<double> a, Array1D<double> wr, Array1D<double> wi, Array2D<double> vl, Array2D<double> vr, Array1D<double> work, int lwork, out int info)
+        public static void Dgeev(char jobvl, char jobvr, int n, Array2D<double> a, Array1D<double> wr, Array1D<double> wi, Array2D<double> vl, Array2D<double> vr, Array1D<double> work, int lwork, out int info)
         {
             info = 0;
 
@@ -950,7 +950,7 @@ namespace Extreme
         /// <summary>
         /// Computes a QR factorization of a general matrix (DGEQRF).
         /// </summary>
-        public static void V(int m, int n, Array2D<double> a, Array1D<double> tau, Array1D<double> work, int lwork, out int info)
+        public static void Dgeqrf(int m, int n, Array2D<double> a, Array1D<double> tau, Array1D<double> work, int lwork, out int info)
         {
             info = 0;
 

@@ -528,7 +528,7 @@ namespace Extreme
         /// real matrix A, in either the 1-norm or the infinity-norm, using
         /// the LU factorization computed by DGETRF.
         /// </summary>
-        public static void O(
+        public static void Dgecon(
             MatrixNorm a,
             int b,
             Array2D<double> c,
@@ -810,7 +810,7 @@ namespace Extreme
         /// 
         /// This is the right-looking Level 3 BLAS version of the algorithm.
         /// </summary>
-        public static void V(
+        public static void Dgetrf(
             int a,
             int b,
             Array2D<double> c,
@@ -925,7 +925,7 @@ namespace Extreme
         /// with a general N-by-N matrix A using the LU factorization computed
         /// by DGETRF.
         /// </summary>
-        public static void Z(
+        public static void Dgetrs(
             TransposeOperation a,
             int b,
             int c,
@@ -1009,7 +1009,7 @@ namespace Extreme
         /// DGETRI computes the inverse of a matrix using the LU factorization
         /// computed by DGETRF.
         /// </summary>
-        public static void O(
+        public static void Dgetri(
             int a,
             Array2D<double> b,
             Array1D<int> c,

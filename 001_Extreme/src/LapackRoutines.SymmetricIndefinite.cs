@@ -14,7 +14,7 @@ namespace Extreme
         /// <summary>
         /// DSYTRF: the blocked symmetric indefinite (Bunch-Kaufman) factorization.
         /// </summary>
-        public static void O(MatrixTriangle triangle, int order, Array2D<double> matrix, Array1D<int> pivots, Array1D<double> work, int workLength,
+        public static void Dsytrf(MatrixTriangle triangle, int order, Array2D<double> matrix, Array1D<int> pivots, Array1D<double> work, int workLength,
             out int info)
         {
             info = 0;

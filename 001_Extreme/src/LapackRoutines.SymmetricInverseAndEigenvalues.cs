@@ -19,7 +19,7 @@ namespace Extreme
 		/// P*L*D*L'*P'. Only the chosen triangle is read and overwritten. A positive ipiv entry
 		/// marks a 1x1 block, a non-positive one marks a 2x2 block. work needs at least n entries.
 		/// </summary>
-		public static void O(MatrixTriangle uplo, int n, Array2D<double> a, Array1D<int> ipiv, Array1D<double> work, out int info)
+		public static void Dsytri(MatrixTriangle uplo, int n, Array2D<double> a, Array1D<int> ipiv, Array1D<double> work, out int info)
 		{
 			info = 0;
 			LinearAlgebraOperations<double, DoubleComplex> linearAlgebra = CoreImplementations.LinearAlgebra;
@@ -240,7 +240,7 @@ namespace Extreme
 		/// matrix. work needs 2n entries, with the first n holding the vectors the estimator asks
 		/// to be solved.
 		/// </summary>
-		public static void O(MatrixTriangle uplo, int n, Array2D<double> a, Array1D<int> ipiv, double anorm, out double rcond, Array1D<double> work, Array1D<int> iwork, out int info)
+		public static void Dsycon(MatrixTriangle uplo, int n, Array2D<double> a, Array1D<int> ipiv, double anorm, out double rcond, Array1D<double> work, Array1D<int> iwork, out int info)
 		{
 			rcond = 0;
 			info = 0;
@@ -550,7 +550,7 @@ namespace Extreme
 		/// lwork or liwork is -1, the routine only reports the minimum and optimal sizes in work[0]
 		/// and iwork[0].
 		/// </summary>
-		public static void O(char jobz, MatrixTriangle uplo, int n, Array2D<double> a, Array1D<double> w, Array1D<double> work, int lwork, Array1D<int> iwork, int liwork, out int info)
+		public static void Dsyevd(char jobz, MatrixTriangle uplo, int n, Array2D<double> a, Array1D<double> w, Array1D<double> work, int lwork, Array1D<int> iwork, int liwork, out int info)
 		{
 			info = 0;
 			bool lower = false;

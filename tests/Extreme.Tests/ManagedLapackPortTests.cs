@@ -160,7 +160,7 @@ namespace Extreme.Tests
                         a[i, j] = s[i, j];
                 int lwork = 1 + 6 * n + 2 * n * n, liwork = 3 + 5 * n;
                 var w = new Array1D<double>(n);
-                LapackRoutines.O('V', uplo, n, a, w, new Array1D<double>(lwork), lwork, new Array1D<int>(liwork), liwork, out int info);
+                LapackRoutines.Dsyevd('V', uplo, n, a, w, new Array1D<double>(lwork), lwork, new Array1D<int>(liwork), liwork, out int info);
                 Assert.Equal(0, info);
                 for (int k = 0; k < n; k++)
                 {
@@ -188,12 +188,12 @@ namespace Extreme.Tests
                 for (int j = 0; j < 3; j++)
                     a[i, j] = av[i, j];
             var ipiv = new Array1D<int>(3);
-            LapackRoutines.V(3, 3, a, ipiv, out int info);
+            LapackRoutines.Dgetrf(3, 3, a, ipiv, out int info);
             Assert.Equal(0, info);
             Assert.Equal(3, ipiv[0]);
             var b = new Array2D<double>(3, 1);
             b[0, 0] = 6; b[1, 0] = 4; b[2, 0] = -5;
-            LapackRoutines.Z(TransposeOperation.None, 3, 1, a, ipiv, b, out info);
+            LapackRoutines.Dgetrs(TransposeOperation.None, 3, 1, a, ipiv, b, out info);
             Assert.Equal(0, info);
             Assert.Equal(1.0, b[0, 0], 12);
             Assert.Equal(-2.0, b[1, 0], 12);
@@ -247,9 +247,9 @@ namespace Extreme.Tests
             var wi = new Array1D<double>(n);
             var vr = new Array2D<double>(n, n);
             var work = new Array1D<double>(1);
-            LapackRoutines.Z('N', 'V', n, a, wr, wi, new Array2D<double>(1, 1), vr, work, -1, out int info);
+            LapackRoutines.Dgeev('N', 'V', n, a, wr, wi, new Array2D<double>(1, 1), vr, work, -1, out int info);
             int lwork = (int)work[0];
-            LapackRoutines.Z('N', 'V', n, a, wr, wi, new Array2D<double>(1, 1), vr, new Array1D<double>(lwork), lwork, out info);
+            LapackRoutines.Dgeev('N', 'V', n, a, wr, wi, new Array2D<double>(1, 1), vr, new Array1D<double>(lwork), lwork, out info);
             Assert.Equal(0, info);
             bool complexPair = false;
             for (int k = 0; k < n; k++)
@@ -286,7 +286,7 @@ namespace Extreme.Tests
                 for (int j = 0; j < n; j++)
                     a[i, j] = av[i, j] = System.Math.Cos(i * n + j) + (i == j ? 3 : 0);
             var tau = new Array1D<double>(n);
-            LapackRoutines.V(m, n, a, tau, new Array1D<double>(64 * n), 64 * n, out int info);
+            LapackRoutines.Dgeqrf(m, n, a, tau, new Array1D<double>(64 * n), 64 * n, out int info);
             Assert.Equal(0, info);
             var r = new double[n, n];
             for (int i = 0; i < n; i++)
@@ -319,9 +319,9 @@ namespace Extreme.Tests
                 var jpvt = new Array1D<int>(n);
                 var tau = new Array1D<double>(n);
                 var work = new Array1D<double>(1);
-                LapackRoutines.O(m, n, a, jpvt, tau, work, -1, out int info);
+                LapackRoutines.Dgeqp3(m, n, a, jpvt, tau, work, -1, out int info);
                 int lwork = (int)work[0];
-                LapackRoutines.O(m, n, a, jpvt, tau, new Array1D<double>(lwork), lwork, out info);
+                LapackRoutines.Dgeqp3(m, n, a, jpvt, tau, new Array1D<double>(lwork), lwork, out info);
                 Assert.Equal(0, info);
                 var r = new double[n, n];
                 for (int i = 0; i < n; i++) for (int j = i; j < n; j++) r[i, j] = a[i, j];
@@ -380,7 +380,7 @@ namespace Extreme.Tests
                         }
                     }
                     var ipiv = new Array1D<int>(n);
-                    LapackRoutines.O(uplo, n, a, ipiv, new Array1D<double>(64 * n), 64 * n, out int info);
+                    LapackRoutines.Dsytrf(uplo, n, a, ipiv, new Array1D<double>(64 * n), 64 * n, out int info);
                     Assert.Equal(0, info);
                     LapackRoutines.V(uplo, n, 1, a, ipiv, b, out info);
                     Assert.Equal(0, info);

@@ -19,7 +19,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             if (!(coreOperations == null || m * n <= threshold.Limit))
                 coreOperations.LUDecompose(m, n, a, ipiv, out info);
             else
-                LapackRoutines.V(m, n, a, ipiv, out info);
+                LapackRoutines.Dgetrf(m, n, a, ipiv, out info);
         }
 
         public override void LUSolve(
@@ -29,7 +29,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             if (!(coreOperations == null || n * n <= threshold.Limit))
                 coreOperations.LUSolve(trans, n, nrhs, a, ipiv, b, out info);
             else
-                LapackRoutines.Z(trans, n, nrhs, a, ipiv, b, out info);
+                LapackRoutines.Dgetrs(trans, n, nrhs, a, ipiv, b, out info);
         }
 
         public override void LUInvert(int n, RealMatrix a, IntVector ipiv, out int info)
@@ -44,7 +44,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 int lwork = n * nb;
                 RealVector work = new RealVector(lwork);
 
-                LapackRoutines.O(n, a, ipiv, work, lwork, out info);
+                LapackRoutines.Dgetri(n, a, ipiv, work, lwork, out info);
             }
         }
 
@@ -58,7 +58,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             RealVector work = new RealVector(4 * n);
             IntVector iwork = new IntVector(n);
 
-            LapackRoutines.O(norm, n, a, anorm, out rcond, work, iwork, out info);
+            LapackRoutines.Dgecon(norm, n, a, anorm, out rcond, work, iwork, out info);
         }
         #endregion
 
@@ -75,7 +75,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 int lwork = n * nb;
                 RealVector work = new RealVector(lwork);
 
-                LapackRoutines.V(m, n, a, tau, work, lwork, out info);
+                LapackRoutines.Dgeqrf(m, n, a, tau, work, lwork, out info);
             }
         }
 
@@ -105,7 +105,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             }
             RealVector work = new RealVector(lwork);
 
-            LapackRoutines.O(m, n, a, jpvt, tau, work, lwork, out info);
+            LapackRoutines.Dgeqp3(m, n, a, jpvt, tau, work, lwork, out info);
         }
 
         public override void QROrthogonalMultiply(MatrixOperationSide side,
@@ -278,7 +278,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 coreOperations.BandLUDecompose(m, n, kl, ku, ab, ipiv, out info);
             }
             else
-            LapackRoutines.BB(m, n, kl, ku, ab, ipiv, out info);
+            LapackRoutines.Dgbtrf(m, n, kl, ku, ab, ipiv, out info);
         }
 
         public override void BandLUSolve(TransposeOperation trans, int n, int kl, int ku,
@@ -289,7 +289,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 coreOperations.BandLUSolve(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
             }
             else
-                LapackRoutines.AB(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
+                LapackRoutines.Dgbtrs(trans, n, kl, ku, nrhs, ab, ipiv, b, out info);
         }
 
         public override void BandLUEstimateCondition(MatrixNorm norm, int n, int kl, int ku,
@@ -305,7 +305,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 RealVector work = new RealVector(4 * n);
                 IntVector iwork = new IntVector(n);
 
-                LapackRoutines.O(norm, n, kl, ku, ab, ipiv, anorm,
+                LapackRoutines.Dgbcon(norm, n, kl, ku, ab, ipiv, anorm,
                     out rcond, work, iwork, out info);
             }
         }
@@ -385,7 +385,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             int lwork = n * nb;
             RealVector work = new RealVector(lwork);
 
-            LapackRoutines.O(storageTriangle, n, a, ipiv, work, lwork, out info);
+            LapackRoutines.Dsytrf(storageTriangle, n, a, ipiv, work, lwork, out info);
         }
 
         public override void SymmetricSolve(
@@ -399,7 +399,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         {
             RealVector work = new RealVector(n);
 
-            LapackRoutines.O(storageTriangle, n, a, ipiv, work, out info);
+            LapackRoutines.Dsytri(storageTriangle, n, a, ipiv, work, out info);
         }
 
         public override void SymmetricEstimateCondition(
@@ -409,7 +409,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             RealVector work = new RealVector(2 * n);
             IntVector iwork = new IntVector(n);
 
-            LapackRoutines.O(storageTriangle, n, a, ipiv, anorm, out rcond, work, iwork, out info);
+            LapackRoutines.Dsycon(storageTriangle, n, a, ipiv, anorm, out rcond, work, iwork, out info);
         }
 
         /// <summary>
@@ -442,7 +442,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             IntVector iwork = new IntVector(liwork);
             RealVector work = new RealVector(lwork);
 
-            LapackRoutines.O(jobz, storageTriangle, n, a, w,
+            LapackRoutines.Dsyevd(jobz, storageTriangle, n, a, w,
                 work, lwork, iwork, liwork, out info);
         }
         #endregion
@@ -463,12 +463,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 RealVector work = new RealVector(1);
 
                 // Query optimal workspace size
-                LapackRoutines.Z(jobvl, jobvr, n, a, wr, wi, vl, vr, work, -1, out info);
+                LapackRoutines.Dgeev(jobvl, jobvr, n, a, wr, wi, vl, vr, work, -1, out info);
 
                 // Extract result
                 int lwork = (int)work[0];
                 work = new RealVector(lwork);
-                LapackRoutines.Z(jobvl, jobvr, n, a, wr, wi, vl, vr, work, lwork, out info);
+                LapackRoutines.Dgeev(jobvl, jobvr, n, a, wr, wi, vl, vr, work, lwork, out info);
             }
         }
         #endregion
