@@ -41,7 +41,7 @@ namespace Extreme
 		/// <param name="info">
 		/// info
 		/// </param>
-		public static void O(MatrixTriangle uplo, int n, Array2D<DoubleComplex> a, double anorm, out double rcond, Array1D<DoubleComplex> work, Array1D<double> rwork, out int info)
+		public static void Zpocon(MatrixTriangle uplo, int n, Array2D<DoubleComplex> a, double anorm, out double rcond, Array1D<DoubleComplex> work, Array1D<double> rwork, out int info)
 		{
 			rcond = 0d;
 			info = 0;
@@ -163,7 +163,7 @@ namespace Extreme
 		/// <param name="info">
 		/// info
 		/// </param>
-		public static void AB(MatrixTriangle uplo, int n, Array2D<DoubleComplex> a, out int info)
+		public static void Zpotrf(MatrixTriangle uplo, int n, Array2D<DoubleComplex> a, out int info)
 		{
 			LinearAlgebraOperations<double, DoubleComplex> kernel = CoreImplementations.LinearAlgebra;
 			bool upper = false;
@@ -276,7 +276,7 @@ namespace Extreme
 		/// <param name="info">
 		/// info
 		/// </param>
-		public static void BB(MatrixTriangle uplo, int n, Array2D<DoubleComplex> a, out int info)
+		public static void Zpotri(MatrixTriangle uplo, int n, Array2D<DoubleComplex> a, out int info)
 		{
 			int lda = a.LeadingDimension;
 			info = 0;
@@ -336,7 +336,7 @@ namespace Extreme
 		/// <param name="info">
 		/// info
 		/// </param>
-		public static void O(MatrixTriangle uplo, int n, int nrhs, Array2D<DoubleComplex> a, Array2D<DoubleComplex> b, out int info)
+		public static void Zpotrs(MatrixTriangle uplo, int n, int nrhs, Array2D<DoubleComplex> a, Array2D<DoubleComplex> b, out int info)
 		{
 			LinearAlgebraOperations<double, DoubleComplex> kernel = CoreImplementations.LinearAlgebra;
 			bool upper = false;

@@ -12,7 +12,7 @@ namespace Extreme
 	{
 		private static Extreme.Mathematics.Implementation.LinearAlgebraOperations<double, DoubleComplex> CoreLinearAlgebra => CoreImplementations.LinearAlgebra;
 
-		public static void O(MatrixNorm norm, MatrixTriangle triangle, MatrixDiagonal diagonal, int size, Array2D<DoubleComplex> matrix, out double reciprocalCondition, Array1D<DoubleComplex> work, Array1D<double> realWork, out int info)
+		public static void Ztrcon(MatrixNorm norm, MatrixTriangle triangle, MatrixDiagonal diagonal, int size, Array2D<DoubleComplex> matrix, out double reciprocalCondition, Array1D<DoubleComplex> work, Array1D<double> realWork, out int info)
 		{
 			reciprocalCondition = 0.0;
 			info = 0;
@@ -89,7 +89,7 @@ namespace Extreme
 				reciprocalCondition = 1.0/matrixNorm/inverseNorm;
 		}
 
-		public static void O(MatrixTriangle triangle, TransposeOperation transpose, MatrixDiagonal diagonal, int size, int rightHandSides, Array2D<DoubleComplex> matrix, Array2D<DoubleComplex> rightHandSide, out int info)
+		public static void Ztrtrs(MatrixTriangle triangle, TransposeOperation transpose, MatrixDiagonal diagonal, int size, int rightHandSides, Array2D<DoubleComplex> matrix, Array2D<DoubleComplex> rightHandSide, out int info)
 		{
 			info = 0;
 			var matrixLeadingDimension = matrix.LeadingDimension;
@@ -335,7 +335,7 @@ namespace Extreme
 			}
 		}
 
-		public static void O(MatrixOperationSide side, TransposeOperation transpose, int rows, int columns, int reflectors, Array2D<DoubleComplex> matrix, Array1D<DoubleComplex> tau, Array2D<DoubleComplex> target, Array1D<DoubleComplex> work, int workLength, out int info)
+		public static void Zunmqr(MatrixOperationSide side, TransposeOperation transpose, int rows, int columns, int reflectors, Array2D<DoubleComplex> matrix, Array1D<DoubleComplex> tau, Array2D<DoubleComplex> target, Array1D<DoubleComplex> work, int workLength, out int info)
 		{
 			info = 0;
 			var blockSize = 0;
@@ -552,7 +552,7 @@ namespace Extreme
 			// Reflector i is stored below the subdiagonal of column i. The block starting at row
 			// low, column low - 1 (0-based) is therefore a QR-style reflector array, and the
 			// target is offset so that only the affected rows or columns change.
-			O(side, transpose, rowCount, columnCount, reflectorCount, matrix.From(low, low - 1), tau.From(low - 1), target.From(rowOffset, columnOffset), work, workLength, out qrInfo);
+			Zunmqr(side, transpose, rowCount, columnCount, reflectorCount, matrix.From(low, low - 1), tau.From(low - 1), target.From(rowOffset, columnOffset), work, workLength, out qrInfo);
 			// The reported size is restored here, because the inner call overwrote work[0].
 			work[0] = new DoubleComplex(workSize);
 		}

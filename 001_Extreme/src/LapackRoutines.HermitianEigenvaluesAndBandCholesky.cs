@@ -13,7 +13,7 @@ namespace Extreme
     {
         // ==================================================================
         // ZHEEVD
-        public static void O(char jobz, MatrixTriangle uplo, int order,
+        public static void Zheevd(char jobz, MatrixTriangle uplo, int order,
             Array2D<DoubleComplex> matrix, Array1D<double> eigenvalues, Array1D<DoubleComplex> work, int workLength,
             Array1D<double> realWork, int realWorkLength, Array1D<int> integerWork, int integerWorkLength, out int info)
         {
@@ -221,7 +221,7 @@ namespace Extreme
 
         // ==================================================================
         // ZPBCON
-        public static void O(MatrixTriangle uplo, int order, int bandwidth,
+        public static void Zpbcon(MatrixTriangle uplo, int order, int bandwidth,
             Array2D<DoubleComplex> matrix, double norm, out double reciprocalCondition,
             Array1D<DoubleComplex> work, Array1D<double> realWork, out int info)
         {
@@ -480,7 +480,7 @@ namespace Extreme
 
         // ==================================================================
         // ZPBTRF
-        public static void Z(MatrixTriangle uplo, int order, int bandwidth,
+        public static void Zpbtrf(MatrixTriangle uplo, int order, int bandwidth,
              Array2D<DoubleComplex> matrix, out int info)
         {
             info = 0;
@@ -773,7 +773,7 @@ namespace Extreme
 
         // ==================================================================
         // ZPBTRS
-        public static void O(MatrixTriangle uplo, int order, int bandwidth, int rightHandSides,
+        public static void Zpbtrs(MatrixTriangle uplo, int order, int bandwidth, int rightHandSides,
             Array2D<DoubleComplex> matrix, Array2D<DoubleComplex> rhs, out int info)
         {
             info = 0;

@@ -334,7 +334,7 @@ namespace Extreme
 		/// kb, ...) and finishes the last small part with the unblocked routine. lwork == -1 only
 		/// reports the optimal size in work[0].
 		/// </summary>
-		public static void O(MatrixTriangle uplo, int n, Array2D<DoubleComplex> a, Array1D<int> ipiv, Array1D<DoubleComplex> work, int lwork, out int info)
+		public static void Zhetrf(MatrixTriangle uplo, int n, Array2D<DoubleComplex> a, Array1D<int> ipiv, Array1D<DoubleComplex> work, int lwork, out int info)
 		{
 			info = 0;
 			bool lquery = false;
@@ -446,7 +446,7 @@ namespace Extreme
 		/// Solves A*X = B using the factorization and pivots from the routines above. B is
 		/// overwritten with X.
 		/// </summary>
-		public static void O(MatrixTriangle uplo, int n, int nrhs, Array2D<DoubleComplex> a, Array1D<int> ipiv, Array2D<DoubleComplex> b, out int info)
+		public static void Zhetrs(MatrixTriangle uplo, int n, int nrhs, Array2D<DoubleComplex> a, Array1D<int> ipiv, Array2D<DoubleComplex> b, out int info)
 		{
 			info = 0;
 			LinearAlgebraOperations<double, DoubleComplex> linearAlgebra = CoreImplementations.LinearAlgebra;

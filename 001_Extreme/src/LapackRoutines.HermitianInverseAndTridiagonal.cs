@@ -19,7 +19,7 @@ namespace Extreme
         /// index, or the 1-based index of a zero 1x1 pivot, in which case the matrix is left
         /// unchanged.
         /// </summary>
-        public static void O(Extreme.Mathematics.MatrixTriangle triangle, int n, Extreme.Collections.Array2D<Extreme.Mathematics.DoubleComplex> matrix, Extreme.Collections.Array1D<int> pivots, Extreme.Collections.Array1D<Extreme.Mathematics.DoubleComplex> work, out int info)
+        public static void Zhetri(Extreme.Mathematics.MatrixTriangle triangle, int n, Extreme.Collections.Array2D<Extreme.Mathematics.DoubleComplex> matrix, Extreme.Collections.Array1D<int> pivots, Extreme.Collections.Array1D<Extreme.Mathematics.DoubleComplex> work, out int info)
         {
             info = 0;
             Extreme.Mathematics.Implementation.LinearAlgebraOperations<double, Extreme.Mathematics.DoubleComplex> lapack = Extreme.Mathematics.CoreImplementations.LinearAlgebra;
@@ -277,7 +277,7 @@ namespace Extreme
         /// when anorm is 0, when a 1x1 pivot is exactly zero, or when the estimated norm of the
         /// inverse is 0. work needs 2n entries.
         /// </summary>
-        public static void O(Extreme.Mathematics.MatrixTriangle triangle, int n, Extreme.Collections.Array2D<Extreme.Mathematics.DoubleComplex> matrix, Extreme.Collections.Array1D<int> pivots, double anorm, out double rcond, Extreme.Collections.Array1D<Extreme.Mathematics.DoubleComplex> work, out int info)
+        public static void Zhecon(Extreme.Mathematics.MatrixTriangle triangle, int n, Extreme.Collections.Array2D<Extreme.Mathematics.DoubleComplex> matrix, Extreme.Collections.Array1D<int> pivots, double anorm, out double rcond, Extreme.Collections.Array1D<Extreme.Mathematics.DoubleComplex> work, out int info)
         {
             rcond = 0;
             info = 0;
@@ -372,7 +372,7 @@ namespace Extreme
                         // This solve assigns info. A pivot that is zero only in its imaginary part
                         // is not caught by the scan above, and a nonzero info from the solve is
                         // passed through.
-                        O(triangle, n, 1, matrix, pivots, work.AsArray2DFrom(0, n), out info);
+                        Zhetrs(triangle, n, 1, matrix, pivots, work.AsArray2DFrom(0, n), out info);
                     }
                     condition = ainvnm == 0;
                     if (!(condition))

@@ -428,7 +428,7 @@ namespace Extreme
                 // Q from ZHETRD with uplo Lower.
                 int i1 = left ? 1 : 0;
                 int i2 = left ? 0 : 1;
-                O(side, trans, mi, ni, nq - 1, a.From(1, 0), tau, c.From(i1, i2), work, lwork, out iinfo);
+                Zunmqr(side, trans, mi, ni, nq - 1, a.From(1, 0), tau, c.From(i1, i2), work, lwork, out iinfo);
             }
             work[0] = new DoubleComplex(lwkopt);
         }

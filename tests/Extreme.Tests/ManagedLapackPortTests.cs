@@ -106,9 +106,9 @@ namespace Extreme.Tests
             var work = new Array1D<DoubleComplex>(1);
             var rwork = new Array1D<double>(1);
             var iwork = new Array1D<int>(1);
-            LapackRoutines.O('V', MatrixTriangle.Upper, n, a, w, work, -1, rwork, -1, iwork, -1, out int info);
+            LapackRoutines.Zheevd('V', MatrixTriangle.Upper, n, a, w, work, -1, rwork, -1, iwork, -1, out int info);
             int lwork = (int)work[0].Re, lrwork = (int)rwork[0], liwork = iwork[0];
-            LapackRoutines.O('V', MatrixTriangle.Upper, n, a, w, new Array1D<DoubleComplex>(lwork), lwork, new Array1D<double>(lrwork), lrwork,
+            LapackRoutines.Zheevd('V', MatrixTriangle.Upper, n, a, w, new Array1D<DoubleComplex>(lwork), lwork, new Array1D<double>(lrwork), lrwork,
                 new Array1D<int>(liwork), liwork, out info);
             Assert.Equal(0, info);
             for (int k = 0; k < n; k++)
@@ -132,7 +132,7 @@ namespace Extreme.Tests
             for (int i = 0; i < 3; i++)
                 for (int j = 0; j < 3; j++)
                     a[i, j] = h[i, j];
-            LapackRoutines.AB(MatrixTriangle.Lower, 3, a, out int info);
+            LapackRoutines.Zpotrf(MatrixTriangle.Lower, 3, a, out int info);
             Assert.Equal(0, info);
             for (int i = 0; i < 3; i++)
                 for (int j = 0; j <= i; j++)
@@ -406,9 +406,9 @@ namespace Extreme.Tests
                         b[i, 0] += a[i, j] * (j + 1);
                     }
                 var ipiv = new Array1D<int>(n);
-                LapackRoutines.O(uplo, n, a, ipiv, new Array1D<DoubleComplex>(64 * n), 64 * n, out int info);
+                LapackRoutines.Zhetrf(uplo, n, a, ipiv, new Array1D<DoubleComplex>(64 * n), 64 * n, out int info);
                 Assert.Equal(0, info);
-                LapackRoutines.O(uplo, n, 1, a, ipiv, b, out info);
+                LapackRoutines.Zhetrs(uplo, n, 1, a, ipiv, b, out info);
                 for (int i = 0; i < n; i++)
                     Assert.True(DoubleComplex.Abs(b[i, 0] - (i + 1)) < 1e-8);
             }

@@ -107,7 +107,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             int lwork = Math.Max(1, nw) * nb;
             ComplexVector work = new ComplexVector(lwork);
 
-            LapackRoutines.O(side, trans, m, n, k, a, tau, c, work, lwork, out info);
+            LapackRoutines.Zunmqr(side, trans, m, n, k, a, tau, c, work, lwork, out info);
         }
         #endregion
 
@@ -117,7 +117,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             MatrixTriangle storageTriangle, TransposeOperation trans,
             MatrixDiagonal diag, int n, int nrhs, ComplexMatrix a, ComplexMatrix b, out int info)
         {
-            LapackRoutines.O(storageTriangle, trans, diag, n, nrhs, a, b, out info);
+            LapackRoutines.Ztrtrs(storageTriangle, trans, diag, n, nrhs, a, b, out info);
         }
 
         public override void TriangularInvert(
@@ -133,7 +133,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             ComplexVector work = new ComplexVector(2 * n);
             RealVector rwork = new RealVector(n);
 
-            LapackRoutines.O(norm, storageTriangle, diag, n, a, out rcond, work, rwork, out info);
+            LapackRoutines.Ztrcon(norm, storageTriangle, diag, n, a, out rcond, work, rwork, out info);
         }
         #endregion
 
@@ -142,18 +142,18 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         public override void CholeskyDecompose(
             MatrixTriangle storageTriangle, int n, ComplexMatrix a, out int info)
         {
-            LapackRoutines.AB(storageTriangle, n, a, out info);
+            LapackRoutines.Zpotrf(storageTriangle, n, a, out info);
         }
 
         public override void CholeskyInvert(MatrixTriangle storageTriangle, int n, ComplexMatrix a, out int info)
         {
-            LapackRoutines.BB(storageTriangle, n, a, out info);
+            LapackRoutines.Zpotri(storageTriangle, n, a, out info);
         }
 
         public override void CholeskySolve(
             MatrixTriangle storageTriangle, int n, int nrhs, ComplexMatrix a, ComplexMatrix b, out int info)
         {
-            LapackRoutines.O(storageTriangle, n, nrhs, a, b, out info);
+            LapackRoutines.Zpotrs(storageTriangle, n, nrhs, a, b, out info);
         }
 
         public override void CholeskyEstimateCondition(
@@ -162,7 +162,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             ComplexVector work = new ComplexVector(2 * n);
             RealVector rwork = new RealVector(n);
 
-            LapackRoutines.O(storageTriangle, n, a, aNorm, out rcond, work, rwork, out info);
+            LapackRoutines.Zpocon(storageTriangle, n, a, aNorm, out rcond, work, rwork, out info);
         }
         #endregion
 
@@ -178,13 +178,13 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             int lwork = n * nb;
             ComplexVector work = new ComplexVector(lwork);
 
-            LapackRoutines.O(storageTriangle, n, a, ipiv, work, lwork, out info);
+            LapackRoutines.Zhetrf(storageTriangle, n, a, ipiv, work, lwork, out info);
         }
 
         public override void HermitianSolve(
             MatrixTriangle storageTriangle, int n, int nrhs, ComplexMatrix a, IntVector ipiv, ComplexMatrix b, out int info)
         {
-            LapackRoutines.O(storageTriangle, n, nrhs, a, ipiv, b, out info);
+            LapackRoutines.Zhetrs(storageTriangle, n, nrhs, a, ipiv, b, out info);
         }
 
         public override void HermitianInvert(MatrixTriangle storageTriangle, int n, ComplexMatrix a, IntVector ipiv, out int info)
@@ -193,7 +193,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             // argument.
             ComplexVector work = new ComplexVector(n);
 
-            LapackRoutines.O(storageTriangle, n, a, ipiv, work, out info);
+            LapackRoutines.Zhetri(storageTriangle, n, a, ipiv, work, out info);
         }
 
         public override void HermitianEstimateCondition(
@@ -201,7 +201,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         {
             ComplexVector work = new ComplexVector(2 * n);
 
-            LapackRoutines.O(storageTriangle, n, a, ipiv, anorm, out rcond, work, out info);
+            LapackRoutines.Zhecon(storageTriangle, n, a, ipiv, anorm, out rcond, work, out info);
         }
         #endregion
 
@@ -251,7 +251,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             IntVector iwork = new IntVector(1);
 
             // Query optimal workspace size
-            LapackRoutines.O(jobz, storageTriangle, n, a,
+            LapackRoutines.Zheevd(jobz, storageTriangle, n, a,
                 w, work, -1, rwork, -1, iwork, -1, out info);
 
             // Extract result
@@ -263,7 +263,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             rwork = new RealVector(lrwork);
             int liwork = iwork[0];
             iwork = new IntVector(liwork);
-            LapackRoutines.O(jobz, storageTriangle, n, a, w, work, lwork, rwork, lrwork,
+            LapackRoutines.Zheevd(jobz, storageTriangle, n, a, w, work, lwork, rwork, lrwork,
                 iwork, liwork, out info);
         }
 
@@ -317,13 +317,13 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         public override void BandCholeskyDecompose(MatrixTriangle storageTriangle,
             int n, int kd, ComplexMatrix ab, out int info)
         {
-            LapackRoutines.Z(storageTriangle, n, kd, ab, out info);
+            LapackRoutines.Zpbtrf(storageTriangle, n, kd, ab, out info);
         }
 
         public override void BandCholeskySolve(
             MatrixTriangle storageTriangle, int n, int kd, int nrhs, ComplexMatrix ab, ComplexMatrix b, out int info)
         {
-            LapackRoutines.O(storageTriangle, n, kd, nrhs, ab, b, out info);
+            LapackRoutines.Zpbtrs(storageTriangle, n, kd, nrhs, ab, b, out info);
         }
 
         public override void BandCholeskyEstimateCondition(MatrixTriangle storageTriangle,
@@ -332,7 +332,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
             ComplexVector work = new ComplexVector(2 * n);
             RealVector rwork = new RealVector(n);
 
-            LapackRoutines.O(storageTriangle, n, kd, ab, anorm, out rcond, work, rwork, out info);
+            LapackRoutines.Zpbcon(storageTriangle, n, kd, ab, anorm, out rcond, work, rwork, out info);
         }
         #endregion
 
