@@ -390,7 +390,7 @@ namespace Extreme
         /// ZTRTRI computes the inverse of a complex upper or lower triangular
         /// matrix A.
         /// This is the Level 3 BLAS version of the algorithm.</summary>
-        public static void V(Extreme.Mathematics.MatrixTriangle uplo, Extreme.Mathematics.MatrixDiagonal diag,
+        public static void Ztrtri(Extreme.Mathematics.MatrixTriangle uplo, Extreme.Mathematics.MatrixDiagonal diag,
             int n, Collections.Array2D<VEC> a,
             out int info)
         {

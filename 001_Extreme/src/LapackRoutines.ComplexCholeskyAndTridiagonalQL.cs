@@ -300,7 +300,7 @@ namespace Extreme
 			}
 
 			// Invert the triangular Cholesky factor U or L.
-			V(uplo, MatrixDiagonal.NonUnitDiagonal, n, a, out info);
+			Ztrtri(uplo, MatrixDiagonal.NonUnitDiagonal, n, a, out info);
 			// A positive info means the triangular factor has a zero diagonal entry, so A is
 			// singular and the product step is skipped.
 			if (info > 0) {

@@ -154,7 +154,7 @@ namespace Extreme
             }
             if (query || n == 0) return;
             // Invert U; a singular U leaves info > 0 and nothing more is done.
-            V(MatrixTriangle.Upper, MatrixDiagonal.NonUnitDiagonal, n, a, out info);
+            Ztrtri(MatrixTriangle.Upper, MatrixDiagonal.NonUnitDiagonal, n, a, out info);
             if (info > 0) return;
             int nbmin = 2;
             int ldwork = n;

@@ -1061,7 +1061,7 @@ namespace Extreme
                                 if (a == 0) return;
                                 // U is inverted in place first. A singular U (i > 0) returns with
                                 // A partly overwritten.
-                                V(MatrixTriangle.Upper, MatrixDiagonal.NonUnitDiagonal, a, b, out i);
+                                Dtrtri(MatrixTriangle.Upper, MatrixDiagonal.NonUnitDiagonal, a, b, out i);
                                 do
                                 {
                                     if (i > 0) return;

@@ -314,7 +314,7 @@ namespace Extreme
 				{
 					break;
 				}
-				V(uplo, n, 1, a, ipiv, work.AsArray2DFrom(0, n), out info);
+				Dsytrs(uplo, n, 1, a, ipiv, work.AsArray2DFrom(0, n), out info);
 			}
 
 			if (ainvnm != 0)

@@ -104,7 +104,7 @@ namespace Extreme
         /// <summary>
         /// DSYTRS: the solve using a symmetric indefinite factorization.
         /// </summary>
-        public static void V(MatrixTriangle triangle, int order, int rhsCount, Array2D<double> factor, Array1D<int> pivots,
+        public static void Dsytrs(MatrixTriangle triangle, int order, int rhsCount, Array2D<double> factor, Array1D<int> pivots,
             Array2D<double> rhs, out int info)
         {
             info = 0;
@@ -608,7 +608,7 @@ namespace Extreme
         /// DTRTRI: inverts the uplo triangle of a in place. info &gt; 0 is the one-based index of
         /// a zero diagonal entry, in which case a is left unchanged.
         /// </summary>
-        public static void V(MatrixTriangle uplo, MatrixDiagonal diag, int n, Array2D<double> a, out int info)
+        public static void Dtrtri(MatrixTriangle uplo, MatrixDiagonal diag, int n, Array2D<double> a, out int info)
         {
             var blas = Extreme.Mathematics.CoreImplementations.LinearAlgebra;
             bool upper = uplo == MatrixTriangle.Upper;

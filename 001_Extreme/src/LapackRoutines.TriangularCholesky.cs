@@ -210,7 +210,7 @@ namespace Extreme
                 return;
             }
             if (n == 0) return;
-            V(uplo, MatrixDiagonal.NonUnitDiagonal, n, a, out info);
+            Dtrtri(uplo, MatrixDiagonal.NonUnitDiagonal, n, a, out info);
             if (info > 0) return;
             Dlauum(uplo, n, a, out info);
         }

@@ -382,7 +382,7 @@ namespace Extreme.Tests
                     var ipiv = new Array1D<int>(n);
                     LapackRoutines.Dsytrf(uplo, n, a, ipiv, new Array1D<double>(64 * n), 64 * n, out int info);
                     Assert.Equal(0, info);
-                    LapackRoutines.V(uplo, n, 1, a, ipiv, b, out info);
+                    LapackRoutines.Dsytrs(uplo, n, 1, a, ipiv, b, out info);
                     Assert.Equal(0, info);
                     for (int i = 0; i < n; i++)
                         Assert.Equal(i + 1.0, b[i, 0], 8);

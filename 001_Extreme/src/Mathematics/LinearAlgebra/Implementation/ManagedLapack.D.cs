@@ -140,7 +140,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
                 coreOperations.TriangularInvert(storageTriangle, diag, n, a, out info);
             }
             else
-                LapackRoutines.V(storageTriangle, diag, n, a, out info);
+                LapackRoutines.Dtrtri(storageTriangle, diag, n, a, out info);
         }
 
         public override void TriangularSolve(
@@ -391,7 +391,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         public override void SymmetricSolve(
             MatrixTriangle storageTriangle, int n, int nrhs, RealMatrix a, IntVector ipiv, RealMatrix b, out int info)
         {
-            LapackRoutines.V(storageTriangle, n, nrhs, a, ipiv, b, out info);
+            LapackRoutines.Dsytrs(storageTriangle, n, nrhs, a, ipiv, b, out info);
         }
 
         public override void SymmetricInvert(

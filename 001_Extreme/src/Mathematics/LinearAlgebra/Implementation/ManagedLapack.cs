@@ -123,7 +123,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation
         public override void TriangularInvert(
             MatrixTriangle storageTriangle, MatrixDiagonal diag, int n, ComplexMatrix a, out int info)
         {
-            LapackRoutines.V(storageTriangle, diag, n, a, out info);
+            LapackRoutines.Ztrtri(storageTriangle, diag, n, a, out info);
         }
 
         public override void TriangularEstimateCondition(
