@@ -9,7 +9,7 @@ namespace Extreme
     /// <summary>
     /// The complex eigenvalue driver that GenericLapack calls as GenericLapackRoutines&lt;T&gt;.Geev (ZGEEV), with the
     /// balancing ZGEBAL and ZGEBAK, ZUNGHR with ZUNGQR, and the eigenvectors of the Schur form ZTREVC, in
-    /// the form of the double complex ones (LapackRoutines.ComplexDrivers, LapackRoutines.UnitaryFactors, LapackCompatibleOperations.Complex).
+    /// the form of the double complex ones (LapackRoutines.ComplexDrivers, LapackRoutines.UnitaryFactors, LapackRoutines.ComplexDivideAndConquerTriangularInverseAndSchurVectors).
     /// </summary>
     internal partial class GenericLapackRoutines<A>
     {
