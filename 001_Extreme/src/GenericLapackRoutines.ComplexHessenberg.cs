@@ -344,7 +344,7 @@ namespace Extreme
             work[0] = new Complex<A>(Operations<A>.FromInt32(Math.Max(1, n)));
         }
 
-		public static void O(MatrixOperationSide side, TransposeOperation transpose, int rows, int columns, int reflectors, Array2D<Complex<A>> matrix, Array1D<Complex<A>> tau, Array2D<Complex<A>> target, Array1D<Complex<A>> work, int workLength, out int info)
+		public static void Unmqr(MatrixOperationSide side, TransposeOperation transpose, int rows, int columns, int reflectors, Array2D<Complex<A>> matrix, Array1D<Complex<A>> tau, Array2D<Complex<A>> target, Array1D<Complex<A>> work, int workLength, out int info)
 		{
             Func<A, A, A> add = Operations<A>.Add, sub = Operations<A>.Subtract, mul = Operations<A>.Multiply, div = Operations<A>.Divide;
             Func<A, A, bool> lt = Operations<A>.LessThan, le = Operations<A>.LessThanOrEqual, gt = Operations<A>.GreaterThan, ge = Operations<A>.GreaterThanOrEqual;
@@ -567,7 +567,7 @@ namespace Extreme
 			// Reflector i is stored below the subdiagonal of column i. The block starting at row
 			// low, column low - 1 (0-based) is therefore a QR-style reflector array, and the
 			// target is offset so that only the affected rows or columns change.
-			O(side, transpose, rowCount, columnCount, reflectorCount, matrix.From(low, low - 1), tau.From(low - 1), target.From(rowOffset, columnOffset), work, workLength, out qrInfo);
+			Unmqr(side, transpose, rowCount, columnCount, reflectorCount, matrix.From(low, low - 1), tau.From(low - 1), target.From(rowOffset, columnOffset), work, workLength, out qrInfo);
 			// The reported size is restored here, because the inner call overwrote work[0].
 			work[0] = new Complex<A>(Operations<A>.FromInt32(workSize));
 		}

@@ -420,7 +420,7 @@ internal partial class GenericLapackRoutines<A>
     /// 
     /// This is the unblocked version of the algorithm.
     /// </summary>
-    public static void Z(int m, int n, int kl, int ku, Array2D<Complex<A>> ab, Array1D<int> ipiv, out int info)
+    public static void Gbtrf(int m, int n, int kl, int ku, Array2D<Complex<A>> ab, Array1D<int> ipiv, out int info)
     {
         info = 0;
         int j = 0;

@@ -108,7 +108,7 @@ namespace Extreme
                         rowOffset = 0;
                         columnOffset = 1;
                     }
-                    O(side, trans, mi, ni, nq - (1), a.From((1), (0)), tau, c.From(rowOffset, columnOffset), work, lwork, out iinfo);
+                    Unmqr(side, trans, mi, ni, nq - (1), a.From((1), (0)), tau, c.From(rowOffset, columnOffset), work, lwork, out iinfo);
                 }
                 work[0] = Operations<Complex<A>>.FromInt32(lwkopt);
             }

@@ -24,7 +24,7 @@ namespace Extreme.Tests
                 0, I, 3, -I,
                 0, 1, 2, 0 }, 0, 4);
             var ipiv = new Array1D<int>(3);
-            GenericLapackRoutines<double>.Z(3, 3, 1, 1, ab, ipiv, out int info);
+            GenericLapackRoutines<double>.Gbtrf(3, 3, 1, 1, ab, ipiv, out int info);
             Assert.Equal(0, info);
             Assert.Equal(2, ipiv[0]);
             var b = new Array2D<C>(new C[] { 0, new C(3, 3), 3 }, 0, 3);
@@ -49,7 +49,7 @@ namespace Extreme.Tests
                 0, 0, 4 * I, 0,
                 0, 0, 1, 0 }, 0, 4);
             var ipiv = new Array1D<int>(3);
-            GenericLapackRoutines<double>.Z(3, 3, 1, 1, ab, ipiv, out int info);
+            GenericLapackRoutines<double>.Gbtrf(3, 3, 1, 1, ab, ipiv, out int info);
             GenericLapackRoutines<double>.Gbcon(MatrixNorm.OneNorm, 3, 1, 1, ab, ipiv, 4.0, out double rcond,
                 new Array1D<C>(6), new Array1D<double>(3), out info);
             Assert.Equal(0, info);

@@ -84,7 +84,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 			int blockSize = System.Math.Min(64, GenericLapackRoutines<T>.Ilaenv(1, "ZUNMQR", options, m, n, k, -1));
 			int lwork = System.Math.Max(1, order) * blockSize;
 			Array1D<Complex<T>> work = new Array1D<Complex<T>>(lwork);
-			GenericLapackRoutines<T>.O(side, trans, m, n, k, a, tau, c, work, lwork, out info);
+			GenericLapackRoutines<T>.Unmqr(side, trans, m, n, k, a, tau, c, work, lwork, out info);
 		}
 
 		public override void TriangularSolve(MatrixTriangle storageTriangle, TransposeOperation trans, MatrixDiagonal diag, int n, int nrhs, Array2D<Complex<T>> a, Array2D<Complex<T>> b, out int info)
@@ -204,7 +204,7 @@ namespace Extreme.Mathematics.Generic.LinearAlgebra.Implementation
 
 		public override void BandLUDecompose(int m, int n, int kl, int ku, Array2D<Complex<T>> ab, Array1D<int> ipiv, out int info)
 		{
-			GenericLapackRoutines<T>.Z(m, n, kl, ku, ab, ipiv, out info);
+			GenericLapackRoutines<T>.Gbtrf(m, n, kl, ku, ab, ipiv, out info);
 		}
 
 		public override void BandLUSolve(TransposeOperation trans, int n, int kl, int ku, int nrhs, Array2D<Complex<T>> ab, Array1D<int> ipiv, Array2D<Complex<T>> b, out int info)
