@@ -76,7 +76,7 @@ namespace Extreme.Statistics
             : base(data, dependentVariable, independentVariables, 3)
         {
             this.YF =
-                CW.O(data, dependentVariable, independentVariables, false, null);
+                ModelColumns.Create(data, dependentVariable, independentVariables, false, null);
         }
 
         /// <summary>
@@ -93,7 +93,7 @@ namespace Extreme.Statistics
             string[] independentNames;
             UnivariateModel.ParseFormula(formula, out dependentName, out independentNames);
             this.YF =
-                CW.O(data, dependentName, independentNames, false, null);
+                ModelColumns.Create(data, dependentName, independentNames, false, null);
         }
 
 
@@ -299,7 +299,7 @@ namespace Extreme.Statistics
             // call.
             DenseMatrix work = Matrix.Create(correlations.RowCount, correlations.ColumnCount);
 
-            VariableStatus[] status = DV.O<VariableStatus>(variableCount, index => VariableStatus.Excluded);
+            VariableStatus[] status = ArrayHelpers.Create<VariableStatus>(variableCount, index => VariableStatus.Excluded);
             double[] enterStatistics = new double[variableCount];
             double[] removeStatistics = new double[variableCount];
 
@@ -712,7 +712,7 @@ namespace Extreme.Statistics
             {
                 BuildObservations(
                     DependentVariable,
-                    DV.O<NumericalVariable>(
+                    ArrayHelpers.Create<NumericalVariable>(
                         IndependentVariables.Count,
                         index => IndependentVariables[index] as NumericalVariable));
             }

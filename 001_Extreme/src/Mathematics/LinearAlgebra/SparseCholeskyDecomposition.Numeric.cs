@@ -2,14 +2,14 @@ using Extreme.Mathematics.Generic.LinearAlgebra;
 
 namespace Extreme.Mathematics.LinearAlgebra {
     partial class SparseCholeskyDecomposition {
-        private PQ tree;
+        private EliminationTree tree;
 
         /// <summary>
         /// The column counts of L, from the generic sparse Cholesky's elimination analysis.
         /// </summary>
         private int[] SymbolicL(int n, int m, CompressedColumnPattern lower, Eliminator eliminator) {
-            tree = new PQ(n, lower.dpj(n, m));
-            return LN<double>.YF(n, m, lower, tree);
+            tree = new EliminationTree(n, lower.dpj(n, m));
+            return SparseCholeskyDecomposition<double>.YF(n, m, lower, tree);
         }
 
         /// <summary>
@@ -17,7 +17,7 @@ namespace Extreme.Mathematics.LinearAlgebra {
         /// </summary>
         private bool TryNumeric() {
             var A = (SparseCompressedColumnMatrix)BaseMatrix;
-            return new LN<double>(A.Data, false).TryNumeric(Permutation, L.Data, tree);
+            return new SparseCholeskyDecomposition<double>(A.Data, false).TryNumeric(Permutation, L.Data, tree);
         }
     }
 }

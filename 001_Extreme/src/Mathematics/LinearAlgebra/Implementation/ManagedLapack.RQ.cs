@@ -296,12 +296,12 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 
             //     Determine machine dependent parameters to control overflow.
 
-            smlnum = RQ.DLAMCH('S');
+            smlnum = LapackRoutines.DLAMCH('S');
             // bignum is kept as the exact reciprocal of smlnum after each adjustment, so the two
             // thresholds always bracket the same range.
             bignum = 1d / smlnum;
-            RQ.Ignore(ref smlnum, ref bignum);
-            smlnum = smlnum / RQ.DLAMCH('P');
+            LapackRoutines.Ignore(ref smlnum, ref bignum);
+            smlnum = smlnum / LapackRoutines.DLAMCH('P');
             bignum = 1d / smlnum;
             // scale starts at 1 and is only ever multiplied by factors at most 1, or set to 0 on a
             // zero pivot.
@@ -797,7 +797,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                                         //                             A(j,j) = 0:  Set x(1:n) = 0, x(j) = 1, and
                                         //                             scale = 0, and compute a solution to A**T*x = 0.
                                         //
-                                        QQ.O<DoubleComplex>(n, DoubleComplex.Zero, x);
+                                        ArrayKernels.O<DoubleComplex>(n, DoubleComplex.Zero, x);
                                         i = n;
                                         x[j] = DoubleComplex.One;
                                         scale = 0.0;
@@ -935,7 +935,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                                         //                             A(j,j) = 0:  Set x(1:n) = 0, x(j) = 1, and
                                         //                             scale = 0, and compute a solution to A**H*x = 0.
                                         //
-                                        QQ.O<DoubleComplex>(n, DoubleComplex.Zero, x);
+                                        ArrayKernels.O<DoubleComplex>(n, DoubleComplex.Zero, x);
                                         i = n;
                                         x[j] = DoubleComplex.One;
                                         scale = 0.0;
@@ -1170,8 +1170,8 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
 
             //     General case
 
-            beta = -ManagedLapack.CopySign(RQ.AB(alphr, alphi, xnorm), alphr);
-            safmin = RQ.DLAMCH('S') / RQ.DLAMCH('E');
+            beta = -ManagedLapack.CopySign(LapackRoutines.AB(alphr, alphi, xnorm), alphr);
+            safmin = LapackRoutines.DLAMCH('S') / LapackRoutines.DLAMCH('E');
             rsafmn = 1d / safmin;
 
             knt = 0;
@@ -1193,7 +1193,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                 // over, which restores their accuracy.
                 xnorm = LinearAlgebra.TwoNorm(n - 1, x);
                 alpha = new DoubleComplex(alphr, alphi);
-                beta = -ManagedLapack.CopySign(RQ.AB(alphr, alphi, xnorm), alphr);
+                beta = -ManagedLapack.CopySign(LapackRoutines.AB(alphr, alphi, xnorm), alphr);
             }
             // tau = (beta - alpha) / beta taken componentwise. With beta = -5, alphr = 3 and alphi
             // = 0, tau = 1.6 + 0i.
@@ -1254,7 +1254,7 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                     aj = a.Column(j);
                     // The upper part of column j is rows 0 to j, capped at m for wide matrices.
                     // With m = 2 and j = 4, two rows are copied.
-                    QQ.O<DoubleComplex>(Math.Min(j + 1, m), aj, bj);
+                    ArrayKernels.O<DoubleComplex>(Math.Min(j + 1, m), aj, bj);
                 }
             } else if (uplo == MatrixTriangle.Lower) {
                 for (j = 0; j < n; j++) {
@@ -1262,14 +1262,14 @@ namespace Extreme.Mathematics.LinearAlgebra.Implementation {
                     aj = a.Column(j);
                     // The lower part of column j is rows j to m - 1, copied from the diagonal
                     // down.
-                    QQ.O<DoubleComplex>(m - j, aj.From(j), bj.From(j));
+                    ArrayKernels.O<DoubleComplex>(m - j, aj.From(j), bj.From(j));
                 }
             } else {
                 // Any uplo other than Upper or Lower copies the full m by n matrix.
                 for (j = 0; j < n; j++) {
                     bj = b.Column(j);
                     aj = a.Column(j);
-                    QQ.O<DoubleComplex>(m, aj, bj);
+                    ArrayKernels.O<DoubleComplex>(m, aj, bj);
                 }
             }
             //
