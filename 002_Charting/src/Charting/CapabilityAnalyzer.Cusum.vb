@@ -20,7 +20,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 
 			If _chartParams.showCusum = 1 And _chartParams.XSigma(_segmentIndex) > 0 Then
 				RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _captions(120))
-				_arcAngle = 0
+				_upperCusum = 0
 				_lowerCusum = 0
 
 				' First find which subgroups are in the selected segment.
@@ -47,37 +47,37 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 								' The head start of H/2 (for example 2.5 when H is 5) is applied
 								' only at the first observation.
 								If _chartParams.CuSumStart <> 0 Then
-									_arcAngle = _chartParams.CusumH / 2
+									_upperCusum = _chartParams.CusumH / 2
 									_lowerCusum = _chartParams.CusumH / 2
 								End If
 							End If
 
 							' The division is guarded by the XSigma > 0 test above. For example,
 							' xbar 10.6, center 10 and sigma 0.2 give 3.
-							_pValue = (_observations(_obsIndex).xbar - _chartParams.XCenter(_segmentIndex)) / _chartParams.XSigma(_segmentIndex)
+							_zValue = (_observations(_obsIndex).xbar - _chartParams.XCenter(_segmentIndex)) / _chartParams.XSigma(_segmentIndex)
 
-							_arcAngle = MathHelper.ScaleValue(0, (_pValue - _chartParams.CuSumK + _arcAngle))
-							_lowerCusum = MathHelper.ScaleValue(0, (-_pValue - _chartParams.CuSumK + _lowerCusum))
+							_upperCusum = MathHelper.ScaleValue(0, (_zValue - _chartParams.CuSumK + _upperCusum))
+							_lowerCusum = MathHelper.ScaleValue(0, (-_zValue - _chartParams.CuSumK + _lowerCusum))
 
 
-							_observations(_obsIndex).Cusum.Upper = _arcAngle
+							_observations(_obsIndex).Cusum.Upper = _upperCusum
 							' The lower sum is kept positive while accumulating and stored
 							' negated.
 							_observations(_obsIndex).Cusum.Lower = (-_lowerCusum)
 
 
 							' Collect the maximum cusum values.
-							MathHelper.UpdateMinMax(_arcAngle, _negativeCusumHLimit, _cusumHLimit)
+							MathHelper.UpdateMinMax(_upperCusum, _negativeCusumHLimit, _cusumHLimit)
 							MathHelper.UpdateMinMax((-_lowerCusum), _negativeCusumHLimit, _cusumHLimit)
 
 
 							' Past H, CuSumRestart 0 resets the sum to zero and 1 resets it to
 							' H/2. Any other value lets it keep accumulating.
-							If (_arcAngle > _chartParams.CusumH) Then
+							If (_upperCusum > _chartParams.CusumH) Then
 								If (_chartParams.CuSumRestart = 0) Then
-									_arcAngle = 0
+									_upperCusum = 0
 								ElseIf (_chartParams.CuSumRestart = 1) Then
-									_arcAngle = _chartParams.CusumH / 2
+									_upperCusum = _chartParams.CusumH / 2
 								End If
 							End If
 

@@ -296,7 +296,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _cellIndexCount As Integer
     Dim _innerRadius As Double
     Dim _outerRadius As Double
-    Dim _arcAngle As Double
+    Dim _upperCusum As Double
     Dim _lowerCusum As Double
     Dim _angleArray() As Double
     Dim _lambdaValue As Double
@@ -350,7 +350,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _deviationArray() As Double = ControlChartHelpers.CapabilityBinEdges()
     Dim _chiSquare As Double
     Dim _dfValue As Double
-    Dim _pValue As Double
+    Dim _zValue As Double
     Dim _outputIndex As Integer
     Dim _outputName As String
 
