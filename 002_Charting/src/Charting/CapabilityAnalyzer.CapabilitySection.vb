@@ -66,8 +66,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 
             _originX = 0
             _pointIndex = 0
-            _innerRadius = 0 'count real tail observations
-            _outerRadius = 0 'store unchi square counts
+            _pooledExpected = 0 'count real tail observations
+            _pooledObserved = 0 'store unchi square counts
             _rangeValue = 0 'keep track of cumultive number of obs
             ' _centerValue holds the running observed count, used to find what is left when the
             ' tail is merged.
@@ -97,19 +97,19 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                         _meanShift = 1.0# - MathHelper2.NormalCdf(2.5)
                         _cellValues(1) = _binBoundary
                     Else
-                        _chiSquare = _deviationArray(_bucket - 1)
-                        _dfValue = _deviationArray(_bucket)
-                        _varianceValue = MathHelper2.NormalCdf(_chiSquare)
-                        _skewValue = MathHelper2.NormalCdf(_dfValue)
+                        _lowerZ = _deviationArray(_bucket - 1)
+                        _upperZ = _deviationArray(_bucket)
+                        _varianceValue = MathHelper2.NormalCdf(_lowerZ)
+                        _skewValue = MathHelper2.NormalCdf(_upperZ)
 
 
                         ' The expected share of an inner class is the normal probability between
                         ' its two z bounds.
                         _meanShift = _skewValue - _varianceValue
-                        _binBoundary = _chiSquare * _chartParams.Sigma(_segmentIndex) + _chartParams.Mean(_segmentIndex)
-                        _averageValue = _dfValue * _chartParams.Sigma(_segmentIndex) + _chartParams.Mean(_segmentIndex)
+                        _binBoundary = _lowerZ * _chartParams.Sigma(_segmentIndex) + _chartParams.Mean(_segmentIndex)
+                        _binUpperBoundary = _upperZ * _chartParams.Sigma(_segmentIndex) + _chartParams.Mean(_segmentIndex)
                         _cellValues(1) = _binBoundary
-                        _cellValues(2) = _averageValue
+                        _cellValues(2) = _binUpperBoundary
 
                     End If
                     _minPosition = _meanShift * _chartParams.capcount(_segmentIndex)
@@ -117,16 +117,16 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                     _centerValue = _centerValue + _chartParams.Freq(_segmentIndex, _bucket)
                     _upperLimit = _rangeValue / _chartParams.capcount(_segmentIndex)
 
-                    _innerRadius = _innerRadius + _minPosition
-                    _outerRadius = _outerRadius + _chartParams.Freq(_segmentIndex, _bucket)
+                    _pooledExpected = _pooledExpected + _minPosition
+                    _pooledObserved = _pooledObserved + _chartParams.Freq(_segmentIndex, _bucket)
 
                     ' Once the expected share of everything up to this class passes 0.95, all the
                     ' expected and observed counts still to come are added to the open pool at
                     ' once. This keeps a thin upper tail from forming its own class. _breakCount
                     ' then moves from 0 to 1.
                     If (_upperLimit > 0.95) And (_breakCount = 0) Then
-                        _innerRadius = _innerRadius + _chartParams.capcount(_segmentIndex) - _rangeValue
-                        _outerRadius = _outerRadius + _chartParams.capcount(_segmentIndex) - _centerValue
+                        _pooledExpected = _pooledExpected + _chartParams.capcount(_segmentIndex) - _rangeValue
+                        _pooledObserved = _pooledObserved + _chartParams.capcount(_segmentIndex) - _centerValue
                         _breakCount = 1
                     End If
 
@@ -134,14 +134,14 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                     ' last class. For example, with capcount 100 the lower tail expects about
                     ' 0.62, so it is merged with the next class. After the pool that took the
                     ' remainder is closed, _breakCount is 2 and later classes add nothing.
-                    If ((_innerRadius > 5) Or (_bucket = 8)) And (_breakCount < 2) Then
+                    If ((_pooledExpected > 5) Or (_bucket = 8)) And (_breakCount < 2) Then
                         _pointIndex = _pointIndex + 1
                         ' This is the chi-square term (observed minus expected) squared over
                         ' expected. For example, observed 12 and expected 10 give 4/10 = 0.4.
                         ' _pointIndex counts the pooled classes closed so far.
-                        _gridStep = (_outerRadius - _innerRadius) * (_outerRadius - _innerRadius) / _innerRadius
-                        _innerRadius = 0 'count real tail observations
-                        _outerRadius = 0 'store unchi square counts
+                        _gridStep = (_pooledObserved - _pooledExpected) * (_pooledObserved - _pooledExpected) / _pooledExpected
+                        _pooledExpected = 0 'count real tail observations
+                        _pooledObserved = 0 'store unchi square counts
                         If _breakCount = 1 Then _breakCount = 2
                     Else
                         _gridStep = 0
@@ -207,21 +207,21 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 
             ' This test and the next use values that this method reads but never sets. The same
             ' alpha rule picks the decision text.
-            If _piValue < _alpha Then
+            If _shapiroProb < _alpha Then
                 _dataTitle = ResourceStrings.GetString(871826)
             Else
                 _dataTitle = ResourceStrings.GetString(875315)
             End If
-            _dataTitle = ResourceStrings.GetString(875489) & Format(_etaValue, ResourceStrings.GetString(804256)) & ResourceStrings.GetString(875399) & Format(_piValue, ResourceStrings.GetString(802553)) & ResourceStrings.GetString(875432) & _dataTitle & ResourceStrings.GetString(172067)
+            _dataTitle = ResourceStrings.GetString(875489) & Format(_shapiroW, ResourceStrings.GetString(804256)) & ResourceStrings.GetString(875399) & Format(_shapiroProb, ResourceStrings.GetString(802553)) & ResourceStrings.GetString(875432) & _dataTitle & ResourceStrings.GetString(172067)
             ReportPrinter.WriteCell(_dataTitle, 0, _heType)
 
 
-            If _scratchTwo < _alpha Then
+            If _tailTestProb < _alpha Then
                 _dataTitle = ResourceStrings.GetString(871826)
             Else
                 _dataTitle = ResourceStrings.GetString(875315)
             End If
-            _dataTitle = ResourceStrings.GetString(875552) & Format(_scratchOne, ResourceStrings.GetString(804256)) & ResourceStrings.GetString(875399) & Format(_scratchTwo, ResourceStrings.GetString(802553)) & ResourceStrings.GetString(875432) & _dataTitle & ResourceStrings.GetString(172067)
+            _dataTitle = ResourceStrings.GetString(875552) & Format(_tailTestZ, ResourceStrings.GetString(804256)) & ResourceStrings.GetString(875399) & Format(_tailTestProb, ResourceStrings.GetString(802553)) & ResourceStrings.GetString(875432) & _dataTitle & ResourceStrings.GetString(172067)
             ReportPrinter.WriteCell(_dataTitle, 0, _heType)
 
             _dataTitle = ""

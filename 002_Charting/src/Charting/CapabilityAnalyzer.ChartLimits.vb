@@ -17,8 +17,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 				_tickOffset = MathHelper2.LookupValueFactor(_chartParams.mincount(_segmentIndex), _valuesArray)
 				_labelOffset = MathHelper.ScaleValue(_cursorX, _tickOffset)
 				_plotBottom = _centerFactorTable(_segmentIndex, _chartType)
-				_axisLength = _d3Constant * _centerLine2(_segmentIndex, _chartType)
-				_dotRadius = _totalCount * _centerLine2(_segmentIndex, _chartType)
+				_axisLength = _d3Constant * _segmentSigmas(_segmentIndex, _chartType)
+				_dotRadius = _totalCount * _segmentSigmas(_segmentIndex, _chartType)
 				_pixelScale = MathHelper.ScaleValue(_axisLength, _dotRadius)
 				' These copy the current plot extents before this segment's limits can widen them.
 				_scaleSum = _deltaValue
@@ -31,8 +31,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 				_countCorrection = MathHelper.ScaleValue(_yAxisMax, _plotRight)
 				_f1Factor = MathHelper.ScaleValue(_barWidth, _barHeight)
 				_plotBottom = _covarianceMatrix(_segmentIndex, _chartType)
-				_axisLength = _barWidth * _centerLine2(_segmentIndex, _chartType)
-				_dotRadius = _barHeight * _centerLine2(_segmentIndex, _chartType)
+				_axisLength = _barWidth * _segmentSigmas(_segmentIndex, _chartType)
+				_dotRadius = _barHeight * _segmentSigmas(_segmentIndex, _chartType)
 				_pixelScale = MathHelper.ScaleValue(_axisLength, _dotRadius)
 				_scaleSum = _residualMean
 				_varianceSum = _residualSum
@@ -113,31 +113,31 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 		' multiplier 3 the extent reaches 6 from the centre, not 3.
 		_muValue = Math.Sqrt(_chartParams.MaxCount)
 		For _segmentIndex = 1 To _segmentCount2
-			' A nonzero FixedMeanInt takes the centre from column 0 of _lowerLimits. Otherwise it
+			' A nonzero FixedMeanInt takes the centre from column 0 of _segmentCenters. Otherwise it
 			' comes from column 1.
 			If _chartParams.FixedMeanInt <> 0 Then
-				_plotBottom = _lowerLimits(_segmentIndex, 0)
+				_plotBottom = _segmentCenters(_segmentIndex, 0)
 			Else
-				_plotBottom = _lowerLimits(_segmentIndex, 1)
+				_plotBottom = _segmentCenters(_segmentIndex, 1)
 			End If
 			
 			_chartParams.XCenter(_segmentIndex) = _plotBottom
-			_chartParams.XSigma(_segmentIndex) = _centerLine2(_segmentIndex, _chartType) / _muValue
+			_chartParams.XSigma(_segmentIndex) = _segmentSigmas(_segmentIndex, _chartType) / _muValue
 			If _chartParams.PrimaryMult <> 0 Then
 				_chartParams.xbarUp(_segmentIndex) = _plotBottom + _chartParams.PrimaryMult * _chartParams.XSigma(_segmentIndex)
 				_chartParams.xbarLow(_segmentIndex) = _plotBottom - _chartParams.PrimaryMult * _chartParams.XSigma(_segmentIndex)
 				
-				_eigenScale = _chartParams.PrimaryMult * _centerLine2(_segmentIndex, _chartType) / Math.Sqrt(_chartParams.mincount(_segmentIndex))
-				If _modeValue < _plotBottom + _eigenScale Then _modeValue = _plotBottom + _eigenScale
-				If _rangeSpan > _plotBottom - _eigenScale Then _rangeSpan = _plotBottom - _eigenScale
+				_limitHalfWidth = _chartParams.PrimaryMult * _segmentSigmas(_segmentIndex, _chartType) / Math.Sqrt(_chartParams.mincount(_segmentIndex))
+				If _modeValue < _plotBottom + _limitHalfWidth Then _modeValue = _plotBottom + _limitHalfWidth
+				If _rangeSpan > _plotBottom - _limitHalfWidth Then _rangeSpan = _plotBottom - _limitHalfWidth
 			End If
 			
 			If _chartParams.SecondaryFlag Then
 				_logValue = _plotBottom + _chartParams.SecondaryMult * _chartParams.XSigma(_segmentIndex)
 				_normValue = _plotBottom - _chartParams.SecondaryMult * _chartParams.XSigma(_segmentIndex)
-				_eigenScale = _chartParams.SecondaryMult * _centerLine2(_segmentIndex, _chartType) / Math.Sqrt(_chartParams.mincount(_segmentIndex))
-				If _modeValue < _plotBottom + _eigenScale Then _modeValue = _plotBottom + _eigenScale
-				If _rangeSpan > _plotBottom - _eigenScale Then _rangeSpan = _plotBottom - _eigenScale
+				_limitHalfWidth = _chartParams.SecondaryMult * _segmentSigmas(_segmentIndex, _chartType) / Math.Sqrt(_chartParams.mincount(_segmentIndex))
+				If _modeValue < _plotBottom + _limitHalfWidth Then _modeValue = _plotBottom + _limitHalfWidth
+				If _rangeSpan > _plotBottom - _limitHalfWidth Then _rangeSpan = _plotBottom - _limitHalfWidth
 			End If
 			
 			Call ControlChartHelpers.ComputeRegressionLine(_segmentIndex, _chartParams.obscount, _chartParams.ChartType, _chartParams.RangeChart, _observations, _chartParams.axbar(_segmentIndex), _chartParams.BxBar(_segmentIndex), _panelForm)

@@ -31,15 +31,15 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
         End If
 
         _segmentCount2 = _chartParams.CalcRows.NumSegments
-        ReDim _segmentMeans(_segmentCount2), _segmentSizes(_segmentCount2), _segmentSumSquares(_segmentCount2), _columnOrder(_segmentCount2), _offsetArray(_segmentCount2), _centerFactorTable(_segmentCount2, 3), _initialRangeLimits(_segmentCount2, 3), _matrixC(_segmentCount2, 3), _toleranceArray(_segmentCount2), _covarianceMatrix(_segmentCount2, 3), _correlationMatrix(_segmentCount2, 3), _inverseMatrix(_segmentCount2, 3), _centerLine2(_segmentCount2, 3), _transformMatrix(_segmentCount2, 3), _angleArray(_segmentCount2), _upperArray(_segmentCount2), _lowerArray(_segmentCount2)
+        ReDim _segmentMeans(_segmentCount2), _segmentSizes(_segmentCount2), _segmentSumSquares(_segmentCount2), _columnOrder(_segmentCount2), _offsetArray(_segmentCount2), _centerFactorTable(_segmentCount2, 3), _initialRangeLimits(_segmentCount2, 3), _matrixC(_segmentCount2, 3), _toleranceArray(_segmentCount2), _covarianceMatrix(_segmentCount2, 3), _correlationMatrix(_segmentCount2, 3), _inverseMatrix(_segmentCount2, 3), _segmentSigmas(_segmentCount2, 3), _trimmedSigmas(_segmentCount2, 3), _angleArray(_segmentCount2), _upperArray(_segmentCount2), _lowerArray(_segmentCount2)
         ' These arrays are only rebuilt at level 1. At other levels the existing arrays and their
         ' values carry over.
         If _levelCount = 1 Then
-            ReDim _initialXbar(_segmentCount2, 3), _initialMeans(_segmentCount2, 3)
+            ReDim _initialSigmas(_segmentCount2, 3), _initialMeans(_segmentCount2, 3)
         End If
 
         ReDim _rawArray(_segmentCount2), _midArray(_segmentCount2)
-        ReDim _lowerLimits(_segmentCount2, 3), _matrixF(_segmentCount2, 3), _pairIndices(_segmentCount2), _pairCounts(_segmentCount2)
+        ReDim _segmentCenters(_segmentCount2, 3), _trimmedCenters(_segmentCount2, 3), _pairIndices(_segmentCount2), _pairCounts(_segmentCount2)
         ' _residualSeries is sized by NumVars, so NumVars must already be final at this point.
         ReDim _residualSeries(_chartParams.NumVars), _chartParams.mincount(_segmentCount2)
         ReDim _chartParams.XCenter(_segmentCount2), _chartParams.XSigma(_segmentCount2), _chartParams.arbar(_segmentCount2), _chartParams.axbar(_segmentCount2), _chartParams.brbar(_segmentCount2), _chartParams.bxbar(_segmentCount2), _chartParams.rcenter(_segmentCount2), _chartParams.rsigma(_segmentCount2), _chartParams.Mean(_segmentCount2), _chartParams.Sigma(_segmentCount2), _chartParams.capcount(_segmentCount2), _chartParams.cl3Lower(_segmentCount2), _chartParams.cl3upper(_segmentCount2), _chartParams.cl4lower(_segmentCount2), _chartParams.cl4upper(_segmentCount2), _chartParams.PrcntUs(_segmentCount2), _chartParams.PrcntLs(_segmentCount2)
@@ -48,7 +48,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
         ReDim _chartParams.Freq(_segmentCount2, 10), _chartParams.xbarLow(_segmentCount2), _chartParams.xbarUp(_segmentCount2), _chartParams.sbarLow(_segmentCount2), _chartParams.sbarUp(_segmentCount2), _chartParams.rbarLow(_segmentCount2), _chartParams.rbarUp(_segmentCount2), _chartParams.Count(_segmentCount2), _binIndices(_segmentCount2), _selectedIndices(_segmentCount2), _excludedIndices(_segmentCount2)
         _capacity = 1000
         _cycleCount = 0
-        ReDim _eigenValues(_capacity)
+        ReDim _baselineValues(_capacity)
         ' Minimum trackers start at +1.7E+308 and maximum trackers at −1.7E+308, so the first
         ' value replaces both. There are three pairs: subgroup range, subgroup mean and subgroup
         ' SD.
@@ -131,8 +131,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                     End If
                     _rowCount = 0
                     _medianValue = 0.0#
-                    _beta3 = 1.7E+308
-                    _beta2 = -1.7E+308
+                    _subgroupMin = 1.7E+308
+                    _subgroupMax = -1.7E+308
                     ' RawData is sized for every column, filled only with present values, then
                     ' trimmed to _rowCount. It ends up holding only the values actually read.
                     ReDim Preserve _observations(_obsIndex).RawData(_chartParams.NumVars)
@@ -141,7 +141,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                             _minimumValue = CDbl(_rawValues(_colorIndex))
                             _residualSeries(_colorIndex) = _minimumValue
                             MathHelper.UpdateMinMax(_minimumValue, _betaLevel, _alphaLevel)
-                            MathHelper.UpdateMinMax(_minimumValue, _beta3, _beta2)
+                            MathHelper.UpdateMinMax(_minimumValue, _subgroupMin, _subgroupMax)
                             _medianValue += _residualSeries(_colorIndex)
                             _rowCount = _rowCount + 1
                             _observations(_obsIndex).RawData(_rowCount) = _minimumValue
@@ -149,16 +149,16 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                     Next
                     _observations(_obsIndex).NumRawData = _rowCount
                     ReDim Preserve _observations(_obsIndex).RawData(_rowCount)
-                    ' _beta3 and _beta2 are the subgroup minimum and maximum, reset high and low
+                    ' _subgroupMin and _subgroupMax are the subgroup minimum and maximum, reset high and low
                     ' for each row. Range is maximum minus minimum.
-                    _observations(_obsIndex).Range = _beta2 - _beta3
+                    _observations(_obsIndex).Range = _subgroupMax - _subgroupMin
                     If _segmentIndex > 0 Then
                         _chartParams.Count(_segmentIndex) += 1
                         _columnOrder(_segmentIndex) += _rowCount
                         ' This sums raw values, not subgroup means, and is later divided by the
                         ' value count in _columnOrder. Each value therefore weighs the same:
                         ' subgroups {1, 3} and {6} give 10 / 3 ≈ 3.33, not the mean of means 4.
-                        _lowerLimits(_segmentIndex, 1) += _medianValue
+                        _segmentCenters(_segmentIndex, 1) += _medianValue
                         _offsetArray(_segmentIndex) += _observations(_obsIndex).Range
                     End If
 
@@ -291,8 +291,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                             End If
                             _rowCount = 0
                             _medianValue = 0.0#
-                            _beta3 = 1.7E+308
-                            _beta2 = -1.7E+308
+                            _subgroupMin = 1.7E+308
+                            _subgroupMax = -1.7E+308
                             ReDim Preserve _observations(_obsIndex).RawData(_chartParams.NumVars)
                             For _colorIndex = 1 To _chartParams.NumVars
                                 If Not _valueItems(_colorIndex).IsMissing Then
@@ -301,7 +301,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                                     _minimumValue = CDbl(_rawValues(_valueItems(_colorIndex).VarNo))
                                     _residualSeries(_colorIndex) = _minimumValue
                                     MathHelper.UpdateMinMax(_minimumValue, _betaLevel, _alphaLevel)
-                                    MathHelper.UpdateMinMax(_minimumValue, _beta3, _beta2)
+                                    MathHelper.UpdateMinMax(_minimumValue, _subgroupMin, _subgroupMax)
                                     _medianValue += _residualSeries(_colorIndex)
                                     _rowCount = _rowCount + 1
                                     _observations(_obsIndex).RawData(_rowCount) = _minimumValue
@@ -309,11 +309,11 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                             Next
                             _observations(_obsIndex).NumRawData = _rowCount
                             ReDim Preserve _observations(_obsIndex).RawData(_rowCount)
-                            _observations(_obsIndex).Range = _beta2 - _beta3
+                            _observations(_obsIndex).Range = _subgroupMax - _subgroupMin
                             If _segmentIndex > 0 Then
                                 _chartParams.Count(_segmentIndex) += 1
                                 _columnOrder(_segmentIndex) += _rowCount
-                                _lowerLimits(_segmentIndex, 1) += _medianValue
+                                _segmentCenters(_segmentIndex, 1) += _medianValue
                                 _offsetArray(_segmentIndex) += _observations(_obsIndex).Range
                             End If
                             _observations(_obsIndex).Count = _rowCount
@@ -425,11 +425,11 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
             If _lowerArray(_segmentIndex) > 1.0# Then
                 _angleArray(_segmentIndex) = _upperArray(_segmentIndex) / _lowerArray(_segmentIndex)
                 If _levelCount = 1 Then
-                    _initialXbar(_segmentIndex, 1) = Math.Sqrt(_midArray(_segmentIndex) / _rawArray(_segmentIndex))    'sigma-hat
+                    _initialSigmas(_segmentIndex, 1) = Math.Sqrt(_midArray(_segmentIndex) / _rawArray(_segmentIndex))    'sigma-hat
                 End If
             Else
                 _angleArray(_segmentIndex) = 0.0#
-                _initialXbar(_segmentIndex, 1) = 0.0#
+                _initialSigmas(_segmentIndex, 1) = 0.0#
             End If
             ' Individuals case: the moving range runs over all observations in order, across
             ' segment boundaries, and is rebuilt the same way on each pass of the segment loop.
@@ -445,24 +445,24 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                         AppHelpers.Tick()
                         RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(268331) & _obsIndex)
                     End If
-                    _chiValue = _observations(_obsIndex).xbar
+                    _currentXbar = _observations(_obsIndex).xbar
                     ' −1.7E+308 also serves as the no-value marker, so a marked mean neither gets
                     ' a range nor becomes the previous point.
-                    If _offsetValue <> -1.7E+308 And _chiValue <> -1.7E+308 Then
+                    If _offsetValue <> -1.7E+308 And _currentXbar <> -1.7E+308 Then
                         _sequenceNumber += 1
-                        _observations(_obsIndex).Range = Math.Abs(_offsetValue - _chiValue)
+                        _observations(_obsIndex).Range = Math.Abs(_offsetValue - _currentXbar)
                         MathHelper.UpdateMinMax(_observations(_obsIndex).Range, _deltaValue, _thresholdLow)
                         _yieldValue = _yieldValue + _observations(_obsIndex).Range
                     Else
                         _observations(_obsIndex).Range = -1.7E+308
                     End If
-                    If _chiValue <> -1.7E+308 Then _offsetValue = _chiValue
+                    If _currentXbar <> -1.7E+308 Then _offsetValue = _currentXbar
                 Next
                 AppHelpers.Tick()
                 If _sequenceNumber > 0 Then _scaleRatio = _yieldValue / _sequenceNumber Else _scaleRatio = 0.0#
             End If
             If _columnOrder(_segmentIndex) > 0 Then
-                _initialMeans(_segmentIndex, 1) = _lowerLimits(_segmentIndex, 1) / _columnOrder(_segmentIndex)
+                _initialMeans(_segmentIndex, 1) = _segmentCenters(_segmentIndex, 1) / _columnOrder(_segmentIndex)
                 _initialMeans(_segmentIndex, 2) = _initialMeans(_segmentIndex, 1)
                 _initialMeans(_segmentIndex, 3) = _initialMeans(_segmentIndex, 1)
             End If
@@ -475,7 +475,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                     _initialRangeLimits(_segmentIndex, 1) = _initialRangeLimits(_segmentIndex, 2)
                     _correlationMatrix(_segmentIndex, 3) = _toleranceArray(_segmentIndex) / _chartParams.Count(_segmentIndex)
                     _correlationMatrix(_segmentIndex, 2) = _correlationMatrix(_segmentIndex, 3)
-                    _correlationMatrix(_segmentIndex, 1) = _initialXbar(_segmentIndex, 1)
+                    _correlationMatrix(_segmentIndex, 1) = _initialSigmas(_segmentIndex, 1)
                 Else
                     _initialRangeLimits(_segmentIndex, 2) = _scaleRatio
                     _initialRangeLimits(_segmentIndex, 3) = _scaleRatio
@@ -491,7 +491,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                         If _correlationMatrix(_segmentIndex, 1) < 0.0# Then _correlationMatrix(_segmentIndex, 1) = 0.0#
                         _correlationMatrix(_segmentIndex, 1) = Math.Sqrt(_correlationMatrix(_segmentIndex, 1))
                         _biasCorrection = MathHelper2.GetBiasFactor(_segmentSizes(_segmentIndex))
-                        _initialXbar(_segmentIndex, 1) = _correlationMatrix(_segmentIndex, 1) / _biasCorrection
+                        _initialSigmas(_segmentIndex, 1) = _correlationMatrix(_segmentIndex, 1) / _biasCorrection
                     End If
                 End If
             End If
@@ -514,24 +514,24 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                 ' otherwise each segment reads _fittedArray, and segments past _footerRow take the
                 ' entry at _headerRow.
                 If _sampleSize = 0 Then
-                    _initialXbar(_segmentIndex, 0) = 0.0#
+                    _initialSigmas(_segmentIndex, 0) = 0.0#
                 ElseIf _chartParams.StageType = 0 Then
-                    _initialXbar(_segmentIndex, 0) = _chartParams.FixedSigma
+                    _initialSigmas(_segmentIndex, 0) = _chartParams.FixedSigma
                 Else
                     If _segmentIndex <= _footerRow Then
-                        _initialXbar(_segmentIndex, 0) = _fittedArray(_segmentIndex)
+                        _initialSigmas(_segmentIndex, 0) = _fittedArray(_segmentIndex)
                     Else
-                        _initialXbar(_segmentIndex, 0) = _fittedArray(_headerRow)
+                        _initialSigmas(_segmentIndex, 0) = _fittedArray(_headerRow)
                     End If
                 End If
             End If
             ' Column 0 turns the fixed sigma into the matching range centre. The SD centre uses
             ' the bias factor, except when _topMargin = 1, where sigma is taken as it is.
-            _initialRangeLimits(_segmentIndex, 0) = _initialXbar(_segmentIndex, 0) * _cursorY
+            _initialRangeLimits(_segmentIndex, 0) = _initialSigmas(_segmentIndex, 0) * _cursorY
             If _topMargin = 1 Then
-                _correlationMatrix(_segmentIndex, 0) = _initialXbar(_segmentIndex, 0)
+                _correlationMatrix(_segmentIndex, 0) = _initialSigmas(_segmentIndex, 0)
             Else
-                _correlationMatrix(_segmentIndex, 0) = _initialXbar(_segmentIndex, 0) * _plotLeft
+                _correlationMatrix(_segmentIndex, 0) = _initialSigmas(_segmentIndex, 0) * _plotLeft
             End If
             ' When FixedMeanInt is 0, the zero placeholder set here is replaced after the loop by
             ' the computed grand mean.
@@ -549,20 +549,20 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                 End If
             End If
             AppHelpers.Tick()
-            _centerLine2(_segmentIndex, 0) = _initialXbar(_segmentIndex, 0)
+            _segmentSigmas(_segmentIndex, 0) = _initialSigmas(_segmentIndex, 0)
             _centerFactorTable(_segmentIndex, 0) = _initialRangeLimits(_segmentIndex, 0)
             _covarianceMatrix(_segmentIndex, 0) = _correlationMatrix(_segmentIndex, 0)
-            _lowerLimits(_segmentIndex, 0) = _initialMeans(_segmentIndex, 0)
+            _segmentCenters(_segmentIndex, 0) = _initialMeans(_segmentIndex, 0)
             ' Columns 2 and 3 are turned into sigma estimates here, R-bar divided by the range
             ' factor and S-bar by the bias factor. The copy loop below must run after these
             ' assignments.
-            _initialXbar(_segmentIndex, 2) = _initialRangeLimits(_segmentIndex, 2) / _cursorY
-            _initialXbar(_segmentIndex, 3) = _correlationMatrix(_segmentIndex, 3) / _plotLeft
-            _initialXbar(_segmentIndex, 1) = _correlationMatrix(_segmentIndex, 1)
+            _initialSigmas(_segmentIndex, 2) = _initialRangeLimits(_segmentIndex, 2) / _cursorY
+            _initialSigmas(_segmentIndex, 3) = _correlationMatrix(_segmentIndex, 3) / _plotLeft
+            _initialSigmas(_segmentIndex, 1) = _correlationMatrix(_segmentIndex, 1)
             For _colorIndex = 1 To 3
-                _centerLine2(_segmentIndex, _colorIndex) = _initialXbar(_segmentIndex, _colorIndex)
+                _segmentSigmas(_segmentIndex, _colorIndex) = _initialSigmas(_segmentIndex, _colorIndex)
                 _covarianceMatrix(_segmentIndex, _colorIndex) = _correlationMatrix(_segmentIndex, _colorIndex)
-                _lowerLimits(_segmentIndex, _colorIndex) = _initialMeans(_segmentIndex, _colorIndex)
+                _segmentCenters(_segmentIndex, _colorIndex) = _initialMeans(_segmentIndex, _colorIndex)
                 _centerFactorTable(_segmentIndex, _colorIndex) = _initialRangeLimits(_segmentIndex, _colorIndex)
             Next
         Next
@@ -571,11 +571,11 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
         ' separate loop.
         If _levelCount = 1 Then
             For _segmentIndex = 1 To _segmentCount2
-                _initialXbar(_segmentIndex, 0) = _centerLine2(_segmentIndex, _chartType)
+                _initialSigmas(_segmentIndex, 0) = _segmentSigmas(_segmentIndex, _chartType)
                 If _chartParams.FixedMeanInt = 0 Then
-                    _initialMeans(_segmentIndex, 0) = _lowerLimits(_segmentIndex, 1)
+                    _initialMeans(_segmentIndex, 0) = _segmentCenters(_segmentIndex, 1)
                 Else
-                    _initialMeans(_segmentIndex, 0) = _lowerLimits(_segmentIndex, 0)
+                    _initialMeans(_segmentIndex, 0) = _segmentCenters(_segmentIndex, 0)
                 End If
             Next
         End If

@@ -10,8 +10,8 @@ Namespace Charting
             ' re-estimated.
             RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _captions(134))
             For _colorIndex = 0 To 3
-                _transformMatrix(_segmentIndex, _colorIndex) = _initialXbar(_segmentIndex, _colorIndex)
-                _matrixF(_segmentIndex, _colorIndex) = _initialMeans(_segmentIndex, _colorIndex)
+                _trimmedSigmas(_segmentIndex, _colorIndex) = _initialSigmas(_segmentIndex, _colorIndex)
+                _trimmedCenters(_segmentIndex, _colorIndex) = _initialMeans(_segmentIndex, _colorIndex)
             Next
             _d3Constant = _chartParams.ThirdMeanConstant
             For _histogramBins = 1 To _codeOffset
@@ -23,12 +23,12 @@ Namespace Charting
                     ' sigma in the column picked by _chartType, so limits tighten as sigma is
                     ' re-estimated each pass.
                     If _chartParams.RangeChart = 0 Then
-                        _thresholdHigh = _transformMatrix(_segmentIndex, _chartType) * (_cursorY + _epsilonValue * _chartParams.ThirdMeanConstant)
+                        _thresholdHigh = _trimmedSigmas(_segmentIndex, _chartType) * (_cursorY + _epsilonValue * _chartParams.ThirdMeanConstant)
                     Else
-                        _thresholdHigh = _transformMatrix(_segmentIndex, _chartType) * (_plotLeft + _epsilonValue * _chartParams.FirstMeanConstant)
+                        _thresholdHigh = _trimmedSigmas(_segmentIndex, _chartType) * (_plotLeft + _epsilonValue * _chartParams.FirstMeanConstant)
                     End If
                 Else
-                    _thresholdHigh = _transformMatrix(_segmentIndex, _chartType) * (_cursorY + _epsilonValue * _chartParams.ThirdMeanConstant)
+                    _thresholdHigh = _trimmedSigmas(_segmentIndex, _chartType) * (_cursorY + _epsilonValue * _chartParams.ThirdMeanConstant)
                 End If
                 _maxTickIndex = 0
                 _rangeSum = 0.0#
@@ -38,9 +38,9 @@ Namespace Charting
                 ' Limits on subgroup means use sigma divided by the square root of the subgroup
                 ' size, e.g. mean 10, _epsilonValue 3, sigma 2, MaxCount 4 gives 7 to 13.
                 _muValue = Math.Sqrt(_chartParams.MaxCount)
-                ' _sigmaRatio holds the upper limit for xbar here, _lowerLimit the lower one.
-                _sigmaRatio = _matrixF(_segmentIndex, 1) + _epsilonValue * _transformMatrix(_segmentIndex, _chartType) / _muValue
-                _lowerLimit = _matrixF(_segmentIndex, 1) - _epsilonValue * _transformMatrix(_segmentIndex, _chartType) / _muValue
+                ' _upperTrimLimit holds the upper limit for xbar here, _lowerLimit the lower one.
+                _upperTrimLimit = _trimmedCenters(_segmentIndex, 1) + _epsilonValue * _trimmedSigmas(_segmentIndex, _chartType) / _muValue
+                _lowerLimit = _trimmedCenters(_segmentIndex, 1) - _epsilonValue * _trimmedSigmas(_segmentIndex, _chartType) / _muValue
 
                 _codeIndex = 0
                 _meanXbar = 0.0#
@@ -55,15 +55,15 @@ Namespace Charting
                             RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(268331) & _obsIndex)
                         End If
                         If _segmentIndex = _observations(_obsIndex).Segment Then
-                            _chiValue = _observations(_obsIndex).xbar
-                            If (_observations(_obsIndex).xbar >= _lowerLimit And _observations(_obsIndex).xbar <= _sigmaRatio) Then
+                            _currentXbar = _observations(_obsIndex).xbar
+                            If (_observations(_obsIndex).xbar >= _lowerLimit And _observations(_obsIndex).xbar <= _upperTrimLimit) Then
                                 ' The first in-limit value of the segment only seeds _offsetValue;
                                 ' it adds nothing to the counts or sums.
-                                If Not (_offsetValue = -1.7E+308) And Not (_chiValue = -1.7E+308) Then
+                                If Not (_offsetValue = -1.7E+308) And Not (_currentXbar = -1.7E+308) Then
                                     _maxTickIndex = _maxTickIndex + 1
                                     ' Moving range between this value and the last accepted one;
                                     ' excluded values are skipped, so a range can span over them.
-                                    _rangeSum = _rangeSum + Math.Abs(_offsetValue - _chiValue)
+                                    _rangeSum = _rangeSum + Math.Abs(_offsetValue - _currentXbar)
                                     _codeIndex = _codeIndex + 1
                                     _meanXbar = _meanXbar + _observations(_obsIndex).xbar * _observations(_obsIndex).Count
                                     _countSum = _countSum + _observations(_obsIndex).Count
@@ -79,11 +79,11 @@ Namespace Charting
 
                                 ' An out-of-limit value leaves _offsetValue unchanged, so the
                                 ' chain resumes from the last accepted value.
-                                _chiValue = -1.7E+308
+                                _currentXbar = -1.7E+308
                             End If
 
-                            If _chiValue <> -1.7E+308 Then
-                                _offsetValue = _chiValue
+                            If _currentXbar <> -1.7E+308 Then
+                                _offsetValue = _currentXbar
 
                             End If
 
@@ -106,7 +106,7 @@ Namespace Charting
                             ' A subgroup is kept only if its spread is not the missing marker, is
                             ' within _thresholdHigh and its mean is within the xbar limits.
                             If _interceptValue > -1.7E+308 AndAlso _interceptValue <= _thresholdHigh Then
-                                If _observations(_obsIndex).xbar >= _lowerLimit And _observations(_obsIndex).xbar <= _sigmaRatio Then
+                                If _observations(_obsIndex).xbar >= _lowerLimit And _observations(_obsIndex).xbar <= _upperTrimLimit Then
                                     _maxTickIndex = _maxTickIndex + 1
                                     _rangeSum = _rangeSum + _observations(_obsIndex).Range
                                     If _observations(_obsIndex).StandardDeviation > 0 Then
@@ -130,7 +130,7 @@ Namespace Charting
                 End If
 
                 For _colorIndex = 1 To 3
-                    _matrixF(_segmentIndex, _colorIndex) = _meanXbar
+                    _trimmedCenters(_segmentIndex, _colorIndex) = _meanXbar
                 Next
                 AppHelpers.Tick()
                 ' Average range and standard deviation are plain means over accepted subgroups,
@@ -150,36 +150,36 @@ Namespace Charting
 
                 'Calculate sigma star from the sum of squares total of the centers and total degrees of freedom
                 If _ssCountSum > 1 Then
-                    _lambdaValue = _ssTotalSum / _ssCountSum
-                    _transformMatrix(_segmentIndex, 1) = Math.Sqrt(_lambdaValue)
+                    _pooledVariance = _ssTotalSum / _ssCountSum
+                    _trimmedSigmas(_segmentIndex, 1) = Math.Sqrt(_pooledVariance)
                 Else
-                    _lambdaValue = 0.0#
-                    _transformMatrix(_segmentIndex, 1) = 0.0#
+                    _pooledVariance = 0.0#
+                    _trimmedSigmas(_segmentIndex, 1) = 0.0#
                 End If
                 AppHelpers.Tick()
 
                 ' Column 3 is the standard-deviation sigma and column 2 the range sigma; the next
                 ' pass reads whichever column _chartType selects.
-                _transformMatrix(_segmentIndex, 3) = _pivotValue / _plotLeft
-                _transformMatrix(_segmentIndex, 2) = _rangeSum / _cursorY
+                _trimmedSigmas(_segmentIndex, 3) = _pivotValue / _plotLeft
+                _trimmedSigmas(_segmentIndex, 2) = _rangeSum / _cursorY
 
             Next
             AppHelpers.Tick()
             For _colorIndex = 1 To 3
-                _matrixF(_segmentIndex, _colorIndex) = _meanXbar
+                _trimmedCenters(_segmentIndex, _colorIndex) = _meanXbar
             Next
             AppHelpers.Tick()
             ' Individual values get a second trimming loop on the raw measurements, which
             ' overwrites column 1.
             If _chartParams.MaxCount = 1 Then
-                _sdValue = _initialXbar(_segmentIndex, 1)
-                _kappaValue = _initialMeans(_segmentIndex, 1)
+                _trimSigma = _initialSigmas(_segmentIndex, 1)
+                _trimCenter = _initialMeans(_segmentIndex, 1)
                 For _histogramBins = 1 To _codeOffset
 
                     ' Limits for individual values use the sigma without any square-root-of-n
                     ' scaling.
-                    _sigmaRatio = _kappaValue + _epsilonValue * _sdValue
-                    _lowerLimit = _kappaValue - _epsilonValue * _sdValue
+                    _upperTrimLimit = _trimCenter + _epsilonValue * _trimSigma
+                    _lowerLimit = _trimCenter - _epsilonValue * _trimSigma
 
                     _segmentSumSquares(_segmentIndex) = 0.0#
                     _segmentMeans(_segmentIndex) = 0.0#
@@ -194,7 +194,7 @@ Namespace Charting
                             ' _valueItems is taken as the measurement.
                             Call ExportHelpers.ApplyRowValues(_observations(_obsIndex).Row, _chartParams.NumVars, _valueItems, _rawValues, _pageWidth)
                             _minimumValue = CDbl(_rawValues(_valueItems(1).VarNo))
-                            If _minimumValue >= _lowerLimit And _minimumValue <= _sigmaRatio Then
+                            If _minimumValue >= _lowerLimit And _minimumValue <= _upperTrimLimit Then
                                 _segmentSizes(_segmentIndex) = _segmentSizes(_segmentIndex) + 1.0#
                                 _segmentMeans(_segmentIndex) = _segmentMeans(_segmentIndex) + _minimumValue
                                 _segmentSumSquares(_segmentIndex) = _segmentSumSquares(_segmentIndex) + _minimumValue * _minimumValue
@@ -214,15 +214,15 @@ Namespace Charting
                         ' Dividing by c4(n) removes the small-sample bias of the sample standard
                         ' deviation; the uncorrected value is kept in _inverseMatrix.
                         _biasCorrection = MathHelper2.C4Factor(_segmentSizes(_segmentIndex)) 'Find c4(n)
-                        _sdValue = _pixelOffset / _biasCorrection
-                        _kappaValue = _segmentMeans(_segmentIndex)
+                        _trimSigma = _pixelOffset / _biasCorrection
+                        _trimCenter = _segmentMeans(_segmentIndex)
 
-                        _matrixF(_segmentIndex, 1) = _kappaValue
-                        _transformMatrix(_segmentIndex, 1) = _sdValue
+                        _trimmedCenters(_segmentIndex, 1) = _trimCenter
+                        _trimmedSigmas(_segmentIndex, 1) = _trimSigma
                         _inverseMatrix(_segmentIndex, 1) = _pixelOffset
                     Else
-                        _matrixF(_segmentIndex, 1) = 0.0#
-                        _transformMatrix(_segmentIndex, 1) = 0.0#
+                        _trimmedCenters(_segmentIndex, 1) = 0.0#
+                        _trimmedSigmas(_segmentIndex, 1) = 0.0#
                         _inverseMatrix(_segmentIndex, 1) = 0.0#
                     End If
 
@@ -232,14 +232,14 @@ Namespace Charting
 
             ' Column 0 of each output keeps the initial estimate; columns 1 to 3 receive the
             ' trimmed results.
-            _centerLine2(_segmentIndex, 0) = _initialXbar(_segmentIndex, 0)
+            _segmentSigmas(_segmentIndex, 0) = _initialSigmas(_segmentIndex, 0)
             _covarianceMatrix(_segmentIndex, 0) = _correlationMatrix(_segmentIndex, 0)
-            _lowerLimits(_segmentIndex, 0) = _initialMeans(_segmentIndex, 0)
+            _segmentCenters(_segmentIndex, 0) = _initialMeans(_segmentIndex, 0)
             _centerFactorTable(_segmentIndex, 0) = _initialRangeLimits(_segmentIndex, 0)
             For _colorIndex = 1 To 3
-                _centerLine2(_segmentIndex, _colorIndex) = _transformMatrix(_segmentIndex, _colorIndex)
+                _segmentSigmas(_segmentIndex, _colorIndex) = _trimmedSigmas(_segmentIndex, _colorIndex)
                 _covarianceMatrix(_segmentIndex, _colorIndex) = _inverseMatrix(_segmentIndex, _colorIndex)
-                _lowerLimits(_segmentIndex, _colorIndex) = _matrixF(_segmentIndex, _colorIndex)
+                _segmentCenters(_segmentIndex, _colorIndex) = _trimmedCenters(_segmentIndex, _colorIndex)
                 _centerFactorTable(_segmentIndex, _colorIndex) = _matrixC(_segmentIndex, _colorIndex)
             Next
             AppHelpers.Tick()

@@ -149,9 +149,9 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 		If (_chartParams.PrimaryFlag + _chartParams.SecondaryFlag = 0) Then Exit Sub
 
 		' Each pair is seeded with opposite extremes, so the first real limit replaces them.
-		' _beta1 and _gammaValue start at the largest value.
-		_beta0 = -1.7E+308
-		_beta1 = -_beta0
+		' _limitsMin and _gammaValue start at the largest value.
+		_limitsMax = -1.7E+308
+		_limitsMin = -_limitsMax
 		_maxRangeLimit = -1.7E+308
 		_gammaValue = -_maxRangeLimit
 
@@ -167,15 +167,15 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 			If (_observations(_obsIndex).Count > 0) And (_segmentIndex > 0) Then
 				' For example, 0.4 / Sqrt(4) = 0.2, and a multiplier of 3 then gives limits of
 				' Mean ± 0.6.
-				_sigmaEstimate = _centerLine2(_segmentIndex, _chartType) / System.Math.Sqrt(_observations(_obsIndex).Count)
+				_sigmaEstimate = _segmentSigmas(_segmentIndex, _chartType) / System.Math.Sqrt(_observations(_obsIndex).Count)
 
 
 				If (_chartParams.FixedMeanInt = 0) Then
 					' Mean(segment) is reused as scratch. It is overwritten below with the range
 					' or deviation center, which is what it holds after the loop.
-					_chartParams.Mean(_segmentIndex) = _lowerLimits(_segmentIndex, 1)
+					_chartParams.Mean(_segmentIndex) = _segmentCenters(_segmentIndex, 1)
 				Else
-					_chartParams.Mean(_segmentIndex) = _lowerLimits(_segmentIndex, 0)
+					_chartParams.Mean(_segmentIndex) = _segmentCenters(_segmentIndex, 0)
 				End If
 
 				If (_chartParams.PrimaryFlag = 1) Then
@@ -185,11 +185,11 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 					_observations(_obsIndex).XPriLimits.Upper = _chartParams.Mean(_segmentIndex) + _limitWidth
 					_observations(_obsIndex).XPriLimits.Lower = _chartParams.Mean(_segmentIndex) - _limitWidth
 
-					MathHelper.UpdateMinMax(_observations(_obsIndex).XPriLimits.Upper, _beta1, _
-								_beta0)
+					MathHelper.UpdateMinMax(_observations(_obsIndex).XPriLimits.Upper, _limitsMin, _
+								_limitsMax)
 
-					MathHelper.UpdateMinMax(_observations(_obsIndex).XPriLimits.Lower, _beta1, _
-								_beta0)
+					MathHelper.UpdateMinMax(_observations(_obsIndex).XPriLimits.Lower, _limitsMin, _
+								_limitsMax)
 				End If
 
 				If (_chartParams.SecondaryFlag = 1) Then
@@ -199,12 +199,12 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 					_observations(_obsIndex).XSecLimits.Upper = _chartParams.Mean(_segmentIndex) + _limitWidth
 					_observations(_obsIndex).XSecLimits.Lower = _chartParams.Mean(_segmentIndex) - _limitWidth
 
-					MathHelper.UpdateMinMax(_observations(_obsIndex).XSecLimits.Upper, _beta1, _
-								_beta0)
+					MathHelper.UpdateMinMax(_observations(_obsIndex).XSecLimits.Upper, _limitsMin, _
+								_limitsMax)
 
 
-					MathHelper.UpdateMinMax(_observations(_obsIndex).XSecLimits.Lower, _beta1, _
-								_beta0)
+					MathHelper.UpdateMinMax(_observations(_obsIndex).XSecLimits.Lower, _limitsMin, _
+								_limitsMax)
 				End If
 
 
@@ -219,7 +219,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 						_d3Factor = MathHelper2.ComputeD3(_observations(_obsIndex).Count, _sigmaFactors)
 					End If
 
-					_sigmaEstimate = _d3Factor * _centerLine2(_segmentIndex, _chartType)
+					_sigmaEstimate = _d3Factor * _segmentSigmas(_segmentIndex, _chartType)
 
 				Else
 
@@ -232,7 +232,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 					End If
 
 					_chartParams.Mean(_segmentIndex) = _covarianceMatrix(_segmentIndex, _chartType)
-					_sigmaEstimate = _f1Factor * _centerLine2(_segmentIndex, _chartType)
+					_sigmaEstimate = _f1Factor * _segmentSigmas(_segmentIndex, _chartType)
 				End If
 				If (_chartParams.PrimaryFlag = 1) Then
 					_limitWidth = _chartParams.PrimaryMult * _sigmaEstimate

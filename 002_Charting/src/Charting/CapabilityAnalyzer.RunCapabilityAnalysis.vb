@@ -23,11 +23,11 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 			' A nonzero FixedMeanInt takes the mean from column 0 of the limits table, otherwise
 			' from column 1.
 			If _chartParams.FixedMeanInt <> 0 Then
-				_chartParams.Mean(_segmentIndex) = _lowerLimits(_segmentIndex, 0)
+				_chartParams.Mean(_segmentIndex) = _segmentCenters(_segmentIndex, 0)
 			Else
-				_chartParams.Mean(_segmentIndex) = _lowerLimits(_segmentIndex, 1)
+				_chartParams.Mean(_segmentIndex) = _segmentCenters(_segmentIndex, 1)
 			End If
-			_chartParams.Sigma(_segmentIndex) = _centerLine2(_segmentIndex, _chartType)
+			_chartParams.Sigma(_segmentIndex) = _segmentSigmas(_segmentIndex, _chartType)
 			_chartParams.PrcntUs(_segmentIndex) = 0
 			_chartParams.PrcntLs(_segmentIndex) = 0
 			
@@ -103,11 +103,11 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 								If _cycleCount > _capacity Then
 									
 									_capacity = _capacity + maxalloc
-									ReDim Preserve _eigenValues(_capacity)
+									ReDim Preserve _baselineValues(_capacity)
 									
 								End If
 								
-								_eigenValues(_cycleCount) = _baselineValue
+								_baselineValues(_cycleCount) = _baselineValue
 								_chartParams.capcount(_segmentIndex) = _chartParams.capcount(_segmentIndex) + 1
 								
 								' Standardising is guarded so a zero sigma never divides.
@@ -139,12 +139,12 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 			
 			' ComputeSpread is given sorted values and runs only with more than two of them.
 			If _cycleCount > 2 Then
-				RankUtilities.SortValues2((_cycleCount), _eigenValues)
-				ShapiroWilkHelper.ComputeSpread(_cycleCount, _eigenValues, _etaValue, _piValue, _fontIndex)
+				RankUtilities.SortValues2((_cycleCount), _baselineValues)
+				ShapiroWilkHelper.ComputeSpread(_cycleCount, _baselineValues, _shapiroW, _shapiroProb, _fontIndex)
 			End If
 			
 			' Tail bins are worked out only from eight values upward.
-			If _cycleCount >= 8 Then ShapiroWilkHelper.ComputeTailBins(_cycleCount, _eigenValues, 2, _scratchOne, _scratchTwo, _fontIndex)
+			If _cycleCount >= 8 Then ShapiroWilkHelper.ComputeTailBins(_cycleCount, _baselineValues, 2, _tailTestZ, _tailTestProb, _fontIndex)
 			
 			Call AppHelpers.Tick()
 			
@@ -174,12 +174,12 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 						
 					Else
 						
-						_chiSquare = _deviationArray(_bucket - 1)
-						_dfValue = _deviationArray(_bucket)
-						_binBoundary = _chiSquare * _chartParams.Sigma(_segmentIndex) + _chartParams.Mean(_segmentIndex)
-						_averageValue = _dfValue * _chartParams.Sigma(_segmentIndex) + _chartParams.Mean(_segmentIndex)
+						_lowerZ = _deviationArray(_bucket - 1)
+						_upperZ = _deviationArray(_bucket)
+						_binBoundary = _lowerZ * _chartParams.Sigma(_segmentIndex) + _chartParams.Mean(_segmentIndex)
+						_binUpperBoundary = _upperZ * _chartParams.Sigma(_segmentIndex) + _chartParams.Mean(_segmentIndex)
 						_chartParams.bin(_segmentIndex, _binIndex).Lower = _binBoundary
-						_chartParams.bin(_segmentIndex, _binIndex).Upper = _averageValue
+						_chartParams.bin(_segmentIndex, _binIndex).Upper = _binUpperBoundary
 						
 					End If
 					

@@ -35,7 +35,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 				' rescanned for each segment, so the work is segments times obscount.
 				If _segmentIndex = Math.Abs(_observations(_obsIndex).Segment) Then
 
-                    ControlChartHelpers.EvaluateRunRules(_segmentIndex, _obsIndex, _chartType, _chartParams, _lowerLimits, _centerLine2, _centerFactorTable, _covarianceMatrix, _observations, _offsetIndices, _panelForm)
+                    ControlChartHelpers.EvaluateRunRules(_segmentIndex, _obsIndex, _chartType, _chartParams, _segmentCenters, _segmentSigmas, _centerFactorTable, _covarianceMatrix, _observations, _offsetIndices, _panelForm)
 
 
 					' Only the lowest-numbered rule that fired is recorded.

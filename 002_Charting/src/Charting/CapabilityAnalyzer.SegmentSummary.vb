@@ -49,14 +49,14 @@ Namespace Charting
             ReportPrinter.SetPosition(_heType, 1, 1)
             ReportPrinter.WriteCell(StringTable2.GetText(972213), 0, StringTable2.GetText(725179), 0, _heType)
             ReportPrinter.SetPosition(_heType, 0, 0)
-            ReportPrinter.WriteCell(StringTable2.GetText(1210728), 0, _lowerLimits(_segmentIndex, 1), _decimalDigits, _heType)
+            ReportPrinter.WriteCell(StringTable2.GetText(1210728), 0, _segmentCenters(_segmentIndex, 1), _decimalDigits, _heType)
             ' A fixed mean adds a second row, taken from column 0, beneath the column 1 value.
             If _chartParams.FixedMeanInt = 1 Then
-                ReportPrinter.WriteCell(StringTable2.GetText(820311), 0, _lowerLimits(_segmentIndex, 0), _decimalDigits, _heType)
+                ReportPrinter.WriteCell(StringTable2.GetText(820311), 0, _segmentCenters(_segmentIndex, 0), _decimalDigits, _heType)
             End If
 
             ' A value of 0 picks the row from _chartType and 1 picks it from RangeChart. Any other
-            ' value writes the _centerLine2 estimate plus the range or S estimate.
+            ' value writes the _segmentSigmas estimate plus the range or S estimate.
             Select Case _iterationLimit
                 Case 0
                     If _chartType = 2 Then
@@ -71,7 +71,7 @@ Namespace Charting
                         ReportPrinter.WriteCell(StringTable2.GetText(972236), 0, _covarianceMatrix(_segmentIndex, 1), _decimalDigits, _heType)
                     End If
                 Case Else
-                    ReportPrinter.WriteCell(StringTable2.GetText(972283), 0, _centerLine2(_segmentIndex, 0), _decimalDigits, _heType)
+                    ReportPrinter.WriteCell(StringTable2.GetText(972283), 0, _segmentSigmas(_segmentIndex, 0), _decimalDigits, _heType)
                     If _chartParams.RangeChart = 0 Then
                         ReportPrinter.WriteCell(StringTable2.GetText(972342), 0, _centerFactorTable(_segmentIndex, 0), _decimalDigits, _heType)
                     Else
@@ -120,21 +120,21 @@ Namespace Charting
             Else
                 _dataTitle = ""
             End If
-            ReportPrinter.WriteCell(StringTable2.GetText(820417) & _dataTitle, 0, _centerFactorTable(_segmentIndex, 2), _decimalDigits, _centerLine2(_segmentIndex, 2), _decimalDigits, _heType)
+            ReportPrinter.WriteCell(StringTable2.GetText(820417) & _dataTitle, 0, _centerFactorTable(_segmentIndex, 2), _decimalDigits, _segmentSigmas(_segmentIndex, 2), _decimalDigits, _heType)
 
             If _chartType = 3 Then
                 _dataTitle = StringTable2.GetText(181313)
             Else
                 _dataTitle = ""
             End If
-            ReportPrinter.WriteCell(StringTable2.GetText(820446) & _dataTitle, 0, _covarianceMatrix(_segmentIndex, 3), _decimalDigits, _centerLine2(_segmentIndex, 3), _decimalDigits, _heType)
+            ReportPrinter.WriteCell(StringTable2.GetText(820446) & _dataTitle, 0, _covarianceMatrix(_segmentIndex, 3), _decimalDigits, _segmentSigmas(_segmentIndex, 3), _decimalDigits, _heType)
 
             If _chartType = 1 Then
                 _dataTitle = StringTable2.GetText(181313)
             Else
                 _dataTitle = ""
             End If
-            ReportPrinter.WriteCell(StringTable2.GetText(820501) & _dataTitle, 0, _covarianceMatrix(_segmentIndex, 1), _decimalDigits, _centerLine2(_segmentIndex, 1), _decimalDigits, _heType)
+            ReportPrinter.WriteCell(StringTable2.GetText(820501) & _dataTitle, 0, _covarianceMatrix(_segmentIndex, 1), _decimalDigits, _segmentSigmas(_segmentIndex, 1), _decimalDigits, _heType)
             ReportPrinter.Commit(_heType)
 
             ' _dataTitle still holds the value set for the third row. These headings therefore
@@ -147,7 +147,7 @@ Namespace Charting
                 ReportPrinter.SetPosition(_heType, 0, 0)
                 ' Column 0 of the three tables is written here, while the rows above use columns
                 ' 2, 3 and 1.
-                ReportPrinter.WriteCell(_centerLine2(_segmentIndex, 0), _decimalDigits, _centerFactorTable(_segmentIndex, 0), _decimalDigits, _covarianceMatrix(_segmentIndex, 0), _decimalDigits, _heType)
+                ReportPrinter.WriteCell(_segmentSigmas(_segmentIndex, 0), _decimalDigits, _centerFactorTable(_segmentIndex, 0), _decimalDigits, _covarianceMatrix(_segmentIndex, 0), _decimalDigits, _heType)
                 ReportPrinter.Commit(_heType)
             End If
 

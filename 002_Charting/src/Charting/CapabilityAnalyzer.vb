@@ -5,8 +5,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     ''' written by one routine stays in place for later routines and later calls until it is
     ''' overwritten. Numeric fields start at zero.
     ''' </summary>
-    Dim _scratchOne As Double
-    Dim _scratchTwo As Double
+    Dim _tailTestZ As Double
+    Dim _tailTestProb As Double
     Dim _breakParams As PlotData.BreakParmType
     Dim _breakCount As Integer
     Dim _biasCorrection As Double
@@ -194,7 +194,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _meanXbar As Double
     Dim _sigmaLower As Double
     ''' <summary>
-    ''' This scalar is a separate field from the two-dimensional _centerLine2 array. Assigning to
+    ''' This scalar is a separate field from the two-dimensional _segmentSigmas array. Assigning to
     ''' one never updates the other.
     ''' </summary>
     Dim _centerLine As Double
@@ -271,9 +271,9 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     ''' Same two-dimensional rule as _cells applies here. Only the last dimension can change under
     ''' ReDim Preserve.
     ''' </summary>
-    Dim _centerLine2(,) As Double
-    Dim _initialXbar(,) As Double
-    Dim _transformMatrix(,) As Double
+    Dim _segmentSigmas(,) As Double
+    Dim _initialSigmas(,) As Double
+    Dim _trimmedSigmas(,) As Double
     Dim _sigmaEstimate As Double
     Dim _scatterPlots() As ChartStructures.ScatterPlotType
     Dim _plotCaption As String
@@ -294,21 +294,21 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     ''' </summary>
     Dim _cellIndices(,) As Integer
     Dim _cellIndexCount As Integer
-    Dim _innerRadius As Double
-    Dim _outerRadius As Double
+    Dim _pooledExpected As Double
+    Dim _pooledObserved As Double
     Dim _upperCusum As Double
     Dim _lowerCusum As Double
     Dim _angleArray() As Double
-    Dim _lambdaValue As Double
-    Dim _etaValue As Double
-    Dim _piValue As Double
+    Dim _pooledVariance As Double
+    Dim _shapiroW As Double
+    Dim _shapiroProb As Double
     Dim _limitWidth As Double
-    Dim _sdValue As Double
-    Dim _kappaValue As Double
+    Dim _trimSigma As Double
+    Dim _trimCenter As Double
     Dim _offsetIndices() As Integer
-    Dim _sigmaRatio As Double
+    Dim _upperTrimLimit As Double
     Dim _iterationLimit As Integer
-    Dim _chiValue As Double
+    Dim _currentXbar As Double
     Dim _groupLimit As Integer
     Dim _factorsExtra() As StatisticalTypes.FactorType
     Dim _varInfo As ImportSettings.VarInfoType
@@ -318,22 +318,22 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _segmentNames() As String
     Dim _minimumValue As Double
     Dim _binBoundary As Double
-    Dim _averageValue As Double
+    Dim _binUpperBoundary As Double
     Dim _medianValue As Double
     Dim _modeValue As Double
     Dim _rangeSpan As Double
     Dim _initialMeans(,) As Double
-    Dim _lowerLimits(,) As Double
-    Dim _matrixF(,) As Double
+    Dim _segmentCenters(,) As Double
+    Dim _trimmedCenters(,) As Double
     Dim _matrixRank As Integer
-    Dim _eigenValues() As Double
-    Dim _eigenScale As Double
+    Dim _baselineValues() As Double
+    Dim _limitHalfWidth As Double
     Dim _dataCells() As Object
     Dim _bucket As Integer
-    Dim _beta0 As Double
-    Dim _beta1 As Double
-    Dim _beta2 As Double
-    Dim _beta3 As Double
+    Dim _limitsMax As Double
+    Dim _limitsMin As Double
+    Dim _subgroupMax As Double
+    Dim _subgroupMin As Double
     Dim _coefficientArray() As Double
     Dim _residualSeries() As Double
     Dim _labelNames() As String
@@ -348,8 +348,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _observedValue As Double
     ' The inner edges of the capability bins (ControlChartHelpers.CapabilityBinEdges).
     Dim _deviationArray() As Double = ControlChartHelpers.CapabilityBinEdges()
-    Dim _chiSquare As Double
-    Dim _dfValue As Double
+    Dim _lowerZ As Double
+    Dim _upperZ As Double
     Dim _zValue As Double
     Dim _outputIndex As Integer
     Dim _outputName As String
@@ -369,7 +369,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
         ' The counts of plots written, by kind (1 control charts, 2 histograms).
         ReDim _codeArray(2)
         FillReportHeader()
-        ' Level 1 estimates the limits and reports them; level 2 reuses its tables (_initialXbar,
+        ' Level 1 estimates the limits and reports them; level 2 reuses its tables (_initialSigmas,
         ' _initialMeans) to draw the charts (its report holds the plots) and report the segments.
         For _levelCount = 1 To 2
             ComputeChartData()
