@@ -119,12 +119,12 @@ Partial Friend NotInheritable Class ControlChartBuilder
         ' or range, as tested at 517.
         Const VL = 1.7E+308
         Const VLMin = -VL
-        Midpoint = VL
-        Upper = VLMin
-        Resistance = Midpoint
-        Conductance = Upper
-        Elasticity = VL
-        Translation = VLMin
+        RangePlotMin = VL
+        RangePlotMax = VLMin
+        MeanPlotMin = RangePlotMin
+        MeanPlotMax = RangePlotMax
+        SdMin = VL
+        SdMax = VLMin
         ' mincount starts at the full subgroup width. It is only lowered at 241 and 408, and only
         ' by subgroups that hold at least one value.
         For Phase = 1 To EndColumn
@@ -132,8 +132,8 @@ Partial Friend NotInheritable Class ControlChartBuilder
         Next Phase
         ' MaxCount stays 0 when no row holds a value, which stops the build at 478.
         _parameters.MaxCount = 0
-        Deviation = VLMin
-        Cutoff = VL
+        ValueMax = VLMin
+        ValueMin = VL
         RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(34))
         Dim c As Integer
         If _parameters.InputType = 0 Then
@@ -210,28 +210,28 @@ Partial Friend NotInheritable Class ControlChartBuilder
                         SeriesNames(_parameters.obscount) = SeriesNames(_parameters.obscount) & StringTable2.GetText(874229)
                     End If
                     LastIndex = 0
-                    Compliance = 0.0#
-                    Signal = VL
-                    Noise = VLMin
+                    SubgroupMean = 0.0#
+                    SubgroupMin = VL
+                    SubgroupMax = VLMin
                     ' RawData is sized for every column and filled with the present values packed
                     ' from index 1. It is then trimmed at 211 to LastIndex.
                     ReDim Preserve _points(_pointIndex).RawData(_parameters.NumVars)
                     For LineIndex = 1 To _parameters.NumVars
                         If EnabledFlags(LineIndex) = False Then
-                            Gravity = CDbl(RowValues(LineIndex))
-                            Percentiles(LineIndex) = Gravity
-                            MathHelper.UpdateMinMax(Gravity, Cutoff, Deviation)
-                            MathHelper.UpdateMinMax(Gravity, Signal, Noise)
-                            Compliance = Compliance + Percentiles(LineIndex)
+                            CellValue = CDbl(RowValues(LineIndex))
+                            Percentiles(LineIndex) = CellValue
+                            MathHelper.UpdateMinMax(CellValue, ValueMin, ValueMax)
+                            MathHelper.UpdateMinMax(CellValue, SubgroupMin, SubgroupMax)
+                            SubgroupMean = SubgroupMean + Percentiles(LineIndex)
                             LastIndex = LastIndex + 1
-                            _points(_pointIndex).RawData(LastIndex) = Gravity
+                            _points(_pointIndex).RawData(LastIndex) = CellValue
                         End If
                     Next LineIndex
                     _points(_pointIndex).NumRawData = LastIndex
                     ReDim Preserve _points(_pointIndex).RawData(LastIndex)
                     ' Range is the largest minus the smallest present value, so a single value
                     ' gives 0.
-                    _points(_pointIndex).Range = Noise - Signal
+                    _points(_pointIndex).Range = SubgroupMax - SubgroupMin
 
                     ' These are the segment sums: Count holds subgroups, ParameterCodes values,
                     ' MeanTable(Phase,1) the value total and Samples the range total. They become
@@ -239,12 +239,12 @@ Partial Friend NotInheritable Class ControlChartBuilder
                     If Phase > 0 Then
                         _parameters.Count(Phase) += 1
                         ParameterCodes(Phase) += LastIndex
-                        MeanTable(Phase, 1) += Compliance
+                        MeanTable(Phase, 1) += SubgroupMean
                         Samples(Phase) += _points(_pointIndex).Range
                     End If
                     _points(_pointIndex).Count = LastIndex
-                    Compliance = Compliance / LastIndex
-                    _points(_pointIndex).xbar = Compliance
+                    SubgroupMean = SubgroupMean / LastIndex
+                    _points(_pointIndex).xbar = SubgroupMean
                     ' These start at VLMin, the same no-value marker that is tested for xbar at
                     ' 517.
                     If _parameters.ShowMA = 1 Then
@@ -262,11 +262,11 @@ Partial Friend NotInheritable Class ControlChartBuilder
                         _points(_pointIndex).ErLimits.Upper = VLMin
                         _points(_pointIndex).ErLimits.Lower = VLMin
                     End If
-                    ' These are extremes across all segments: Midpoint and Upper for ranges,
-                    ' Resistance and Conductance for means. Cutoff and Deviation track single
-                    ' values, and Elasticity and Translation standard deviations.
-                    MathHelper.UpdateMinMax(_points(_pointIndex).Range, Midpoint, Upper)
-                    MathHelper.UpdateMinMax(_points(_pointIndex).xbar, Resistance, Conductance)
+                    ' These are extremes across all segments: RangePlotMin and RangePlotMax for ranges,
+                    ' MeanPlotMin and MeanPlotMax for means. ValueMin and ValueMax track single
+                    ' values, and SdMin and SdMax standard deviations.
+                    MathHelper.UpdateMinMax(_points(_pointIndex).Range, RangePlotMin, RangePlotMax)
+                    MathHelper.UpdateMinMax(_points(_pointIndex).xbar, MeanPlotMin, MeanPlotMax)
                     If LastIndex > 0 And Phase > 0 Then
                         If LastIndex < _parameters.mincount(Phase) Then _parameters.mincount(Phase) = LastIndex
                     End If
@@ -279,7 +279,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                         _points(_pointIndex).StandardDeviation = 0.0
                         For LineIndex = 1 To _parameters.NumVars
                             If EnabledFlags(LineIndex) = False Then
-                                Zoom = Percentiles(LineIndex) - Compliance
+                                Zoom = Percentiles(LineIndex) - SubgroupMean
                                 Zoom = Zoom * Zoom
                                 _points(_pointIndex).SSTotal += Zoom
                                 If Phase > 0 Then Gains(Phase) += Zoom
@@ -309,7 +309,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                                 Thresholds(Phase) += _points(_pointIndex).StandardDeviation * _points(_pointIndex).StandardDeviation * (LastIndex - 1)
                                 Momentum(Phase) += (LastIndex - 1)
                             End If
-                            MathHelper.UpdateMinMax(_points(_pointIndex).StandardDeviation, Elasticity, Translation)
+                            MathHelper.UpdateMinMax(_points(_pointIndex).StandardDeviation, SdMin, SdMax)
                             If Phase > 0 Then DataRanges(Phase) += _points(_pointIndex).StandardDeviation
                         End If
                     ElseIf EnabledFlags(1) = False Then
@@ -404,36 +404,36 @@ Partial Friend NotInheritable Class ControlChartBuilder
                                                             StringTable2.GetText(874229)
                             End If
                             LastIndex = 0
-                            Compliance = 0.0#
-                            Signal = VL
-                            Noise = VLMin
+                            SubgroupMean = 0.0#
+                            SubgroupMin = VL
+                            SubgroupMax = VLMin
                             ReDim Preserve _points(_pointIndex).RawData(_parameters.NumVars)
                             For LineIndex = 1 To _parameters.NumVars
                                 If SampleValues(LineIndex).IsMissing = False Then
                                     ' Values are read through VarNo, so Percentiles is indexed by
                                     ' slot, not by source column.
-                                    Gravity = CDbl(RowValues(SampleValues(LineIndex).VarNo))
-                                    Percentiles(LineIndex) = Gravity
-                                    MathHelper.UpdateMinMax(Gravity, Cutoff, Deviation)
-                                    MathHelper.UpdateMinMax(Gravity, Signal, Noise)
-                                    Compliance = Compliance + Percentiles(LineIndex)
+                                    CellValue = CDbl(RowValues(SampleValues(LineIndex).VarNo))
+                                    Percentiles(LineIndex) = CellValue
+                                    MathHelper.UpdateMinMax(CellValue, ValueMin, ValueMax)
+                                    MathHelper.UpdateMinMax(CellValue, SubgroupMin, SubgroupMax)
+                                    SubgroupMean = SubgroupMean + Percentiles(LineIndex)
                                     LastIndex += 1
-                                    _points(_pointIndex).RawData(LastIndex) = Gravity
+                                    _points(_pointIndex).RawData(LastIndex) = CellValue
                                 End If
                             Next LineIndex
                             _points(_pointIndex).NumRawData = LastIndex
                             ReDim Preserve _points(_pointIndex).RawData(LastIndex)
-                            _points(_pointIndex).Range = Noise - Signal
+                            _points(_pointIndex).Range = SubgroupMax - SubgroupMin
                             'Update Group Counts and Ranges
                             If Phase > 0 Then
                                 _parameters.Count(Phase) += 1
                                 ParameterCodes(Phase) += LastIndex
-                                MeanTable(Phase, 1) += Compliance
+                                MeanTable(Phase, 1) += SubgroupMean
                                 Samples(Phase) += _points(_pointIndex).Range
                             End If
                             _points(_pointIndex).Count = LastIndex
-                            Compliance = Compliance / LastIndex
-                            _points(_pointIndex).xbar = Compliance
+                            SubgroupMean = SubgroupMean / LastIndex
+                            _points(_pointIndex).xbar = SubgroupMean
                             If _parameters.ShowMA = 1 Then
                                 _points(_pointIndex).Ewmaxbar = VLMin
                                 _points(_pointIndex).ExLimits.Upper = VLMin
@@ -449,8 +449,8 @@ Partial Friend NotInheritable Class ControlChartBuilder
                                 _points(_pointIndex).ErLimits.Upper = VLMin
                                 _points(_pointIndex).ErLimits.Lower = VLMin
                             End If
-                            MathHelper.UpdateMinMax(_points(_pointIndex).Range, Midpoint, Upper)
-                            MathHelper.UpdateMinMax(_points(_pointIndex).xbar, Resistance, Conductance)
+                            MathHelper.UpdateMinMax(_points(_pointIndex).Range, RangePlotMin, RangePlotMax)
+                            MathHelper.UpdateMinMax(_points(_pointIndex).xbar, MeanPlotMin, MeanPlotMax)
                             If LastIndex > 0 And Phase > 0 Then
                                 If LastIndex < _parameters.mincount(Phase) Then _parameters.mincount(Phase) = LastIndex
                             End If
@@ -464,7 +464,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                                 _points(_pointIndex).StandardDeviation = 0.0#
                                 For LineIndex = 1 To _parameters.NumVars
                                     If SampleValues(LineIndex).IsMissing = False Then
-                                        Zoom = Percentiles(LineIndex) - Compliance
+                                        Zoom = Percentiles(LineIndex) - SubgroupMean
                                         Zoom = Zoom * Zoom
                                         _points(_pointIndex).SSTotal += Zoom
                                         If Phase > 0 Then Gains(Phase) += Zoom
@@ -482,7 +482,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                                         Thresholds(Phase) += _points(_pointIndex).StandardDeviation * _points(_pointIndex).StandardDeviation * (LastIndex - 1)
                                         Momentum(Phase) += (LastIndex - 1)
                                     End If
-                                    MathHelper.UpdateMinMax(_points(_pointIndex).StandardDeviation, Elasticity, Translation)
+                                    MathHelper.UpdateMinMax(_points(_pointIndex).StandardDeviation, SdMin, SdMax)
                                     If Phase > 0 Then DataRanges(Phase) += _points(_pointIndex).StandardDeviation
                                 End If
                             ElseIf SampleValues(1).IsMissing = False Then
@@ -567,22 +567,22 @@ Partial Friend NotInheritable Class ControlChartBuilder
                 RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(133))
                 Capacity = 0
                 Tilt = 0.0#
-                Damping = VLMin
+                PreviousXbar = VLMin
                 For _pointIndex = 1 To _parameters.obscount
                     If _pointIndex Mod 1000 = 0 Then
                         AppHelpers.Tick()
                         RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(_pointIndex))
                     End If
-                    Stress = _points(_pointIndex).xbar
-                    If ((Damping <> VLMin) = True) And ((Stress <> VLMin) = True) Then
+                    CurrentXbar = _points(_pointIndex).xbar
+                    If ((PreviousXbar <> VLMin) = True) And ((CurrentXbar <> VLMin) = True) Then
                         Capacity = Capacity + 1
-                        _points(_pointIndex).Range = Math.Abs(Damping - Stress)
-                        MathHelper.UpdateMinMax(_points(_pointIndex).Range, Midpoint, Upper)
+                        _points(_pointIndex).Range = Math.Abs(PreviousXbar - CurrentXbar)
+                        MathHelper.UpdateMinMax(_points(_pointIndex).Range, RangePlotMin, RangePlotMax)
                         Tilt = Tilt + _points(_pointIndex).Range
                     Else
                         _points(_pointIndex).Range = VLMin
                     End If
-                    If Stress <> VLMin Then Damping = Stress
+                    If CurrentXbar <> VLMin Then PreviousXbar = CurrentXbar
                 Next _pointIndex
                 AppHelpers.Tick()
                 If Capacity > 0 Then

@@ -236,14 +236,14 @@ Partial Friend NotInheritable Class ControlChartBuilder
         TitleText = ResourceStrings.GetString(875340) & Format(TopMargin, ResourceStrings.GetString(804256)) & ResourceStrings.GetString(875399) & Format(Threshold, ResourceStrings.GetString(802553)) & ResourceStrings.GetString(875432) & TitleText & ResourceStrings.GetString(172067)
         ReportPrinter.WriteCell(TitleText, 0, Header)
 
-        ' RangeB and Pressure are set outside this method, and the same Alpha rule applies to
+        ' ShapiroProb and ShapiroW are set outside this method, and the same Alpha rule applies to
         ' them.
-        If RangeB < Alpha Then
+        If ShapiroProb < Alpha Then
             TitleText = ResourceStrings.GetString(871826)
         Else
             TitleText = ResourceStrings.GetString(875315)
         End If
-        TitleText = ResourceStrings.GetString(875489) & Format(Pressure, ResourceStrings.GetString(804256)) & ResourceStrings.GetString(875399) & Format(RangeB, ResourceStrings.GetString(802553)) & ResourceStrings.GetString(875432) & TitleText & ResourceStrings.GetString(172067)
+        TitleText = ResourceStrings.GetString(875489) & Format(ShapiroW, ResourceStrings.GetString(804256)) & ResourceStrings.GetString(875399) & Format(ShapiroProb, ResourceStrings.GetString(802553)) & ResourceStrings.GetString(875432) & TitleText & ResourceStrings.GetString(172067)
         ReportPrinter.WriteCell(TitleText, 0, Header)
 
         ' Height and ScratchA follow the same Alpha rule.

@@ -15,8 +15,8 @@ Partial Friend NotInheritable Class ControlChartBuilder
                 BaseLine = MathHelper.ScaleValue(ScaleFactor, CenterX)
                 ' These copy the plotting bounds before this stage widens them, so they hold the
                 ' bounds as they stood when the stage began.
-                Length = Midpoint
-                Depth = Upper
+                Length = RangePlotMin
+                Depth = RangePlotMax
             Else
                 MaxX = MinY
                 Factor = _parameters.FirstMeanConstant
@@ -41,11 +41,11 @@ Partial Friend NotInheritable Class ControlChartBuilder
                 ' Only the chart family in use gets real limits; the other family's limits for
                 ' this stage are set to zero.
                 If _parameters.RangeChart = 0 Then
-                    If Upper < Radius Then
-                        Upper = Radius
+                    If RangePlotMax < Radius Then
+                        RangePlotMax = Radius
                     End If
-                    If Midpoint > Skewness Then
-                        Midpoint = Skewness
+                    If RangePlotMin > Skewness Then
+                        RangePlotMin = Skewness
                     End If
                     _parameters.rbarLow(Phase) = Skewness
                     _parameters.rbarUp(Phase) = Radius
@@ -72,11 +72,11 @@ Partial Friend NotInheritable Class ControlChartBuilder
                 Radius = Scale + _parameters.SecondaryMult * BaseLine
                 Skewness = Scale - _parameters.SecondaryMult * BaseLine
                 If _parameters.RangeChart = 0 Then
-                    If Upper < Radius Then
-                        Upper = Radius
+                    If RangePlotMax < Radius Then
+                        RangePlotMax = Radius
                     End If
-                    If Midpoint > Skewness Then
-                        Midpoint = Skewness
+                    If RangePlotMin > Skewness Then
+                        RangePlotMin = Skewness
                     End If
                 Else
                     If Exponent < Radius Then
@@ -97,10 +97,10 @@ Partial Friend NotInheritable Class ControlChartBuilder
             ' The upper spec counts only when its flag is exactly -1, but the lower spec counts
             ' for any nonzero flag. Specs widen the range before any stage limits are applied.
             If _parameters.UpperSpecFlag = -1 Then
-                MathHelper.ExtendRange(_parameters.UpperSpec, Resistance, Conductance)
+                MathHelper.ExtendRange(_parameters.UpperSpec, MeanPlotMin, MeanPlotMax)
             End If
             If _parameters.LowerSpecFlag <> 0 Then
-                MathHelper.ExtendRange(_parameters.LowerSpec, Resistance, Conductance)
+                MathHelper.ExtendRange(_parameters.LowerSpec, MeanPlotMin, MeanPlotMax)
             End If
         End If
         Lambda = System.Math.Sqrt(_parameters.MaxCount)
@@ -121,23 +121,23 @@ Partial Friend NotInheritable Class ControlChartBuilder
             If _parameters.PrimaryMult <> 0 Then
                 _parameters.xbarUp(Phase) = Scale + (_parameters.PrimaryMult * _parameters.XSigma(Phase))
                 _parameters.xbarLow(Phase) = Scale - (_parameters.PrimaryMult * _parameters.XSigma(Phase))
-                Ceiling = _parameters.PrimaryMult * CorrelationMatrix(Phase, Mode) / System.Math.Sqrt(_parameters.mincount(Phase))
-                If Conductance < Scale + Ceiling Then
-                    Conductance = Scale + Ceiling
+                AxisLimitWidth = _parameters.PrimaryMult * CorrelationMatrix(Phase, Mode) / System.Math.Sqrt(_parameters.mincount(Phase))
+                If MeanPlotMax < Scale + AxisLimitWidth Then
+                    MeanPlotMax = Scale + AxisLimitWidth
                 End If
-                If Resistance > Scale - Ceiling Then
-                    Resistance = Scale - Ceiling
+                If MeanPlotMin > Scale - AxisLimitWidth Then
+                    MeanPlotMin = Scale - AxisLimitWidth
                 End If
             End If
             If _parameters.SecondaryFlag <> 0 Then
-                Viscosity = Scale + (_parameters.SecondaryMult * _parameters.XSigma(Phase))
-                Inertia = Scale - (_parameters.SecondaryMult * _parameters.XSigma(Phase))
-                Ceiling = _parameters.SecondaryMult * CorrelationMatrix(Phase, Mode) / System.Math.Sqrt(_parameters.mincount(Phase))
-                If Conductance < Scale + Ceiling Then
-                    Conductance = Scale + Ceiling
+                SecondaryUpper = Scale + (_parameters.SecondaryMult * _parameters.XSigma(Phase))
+                SecondaryLower = Scale - (_parameters.SecondaryMult * _parameters.XSigma(Phase))
+                AxisLimitWidth = _parameters.SecondaryMult * CorrelationMatrix(Phase, Mode) / System.Math.Sqrt(_parameters.mincount(Phase))
+                If MeanPlotMax < Scale + AxisLimitWidth Then
+                    MeanPlotMax = Scale + AxisLimitWidth
                 End If
-                If Resistance > Scale - Ceiling Then
-                    Resistance = Scale - Ceiling
+                If MeanPlotMin > Scale - AxisLimitWidth Then
+                    MeanPlotMin = Scale - AxisLimitWidth
                 End If
             End If
 

@@ -109,12 +109,12 @@ Partial Friend NotInheritable Class ControlChartBuilder
     Private Sub ComputeControlLimits()
         ' Nothing is computed unless at least one of the two limit sets is enabled.
         If _parameters.PrimaryFlag + _parameters.SecondaryFlag = 0 Then Exit Sub
-        ' Ramp and Drift collect the extent of the mean-chart limits, and MeanX and MeanY collect
+        ' XLimitsMax and XLimitsMin collect the extent of the mean-chart limits, and RLimitsMax and RLimitsMin collect
         ' that of the spread chart. Each pair starts inverted so the first limit replaces it.
-        Ramp = -1.7E+308
-        Drift = -Ramp
-        MeanX = -1.7E+308
-        MeanY = -MeanX
+        XLimitsMax = -1.7E+308
+        XLimitsMin = -XLimitsMax
+        RLimitsMax = -1.7E+308
+        RLimitsMin = -RLimitsMax
         For _pointIndex = 1 To _parameters.obscount
             If _pointIndex Mod 1000 = 0 Then
                 AppHelpers.Tick()
@@ -132,18 +132,18 @@ Partial Friend NotInheritable Class ControlChartBuilder
                     _parameters.Mean(Phase) = MeanTable(Phase, 0)
                 End If
                 If _parameters.PrimaryFlag = 1 Then
-                    Humidity = _parameters.PrimaryMult * Sensitivity
-                    _points(_pointIndex).XPriLimits.Upper = _parameters.Mean(Phase) + Humidity
-                    _points(_pointIndex).XPriLimits.Lower = _parameters.Mean(Phase) - Humidity
-                    MathHelper.Update(_points(_pointIndex).XPriLimits.Upper, Drift, Ramp)
-                    MathHelper.Update(_points(_pointIndex).XPriLimits.Lower, Drift, Ramp)
+                    LimitWidth = _parameters.PrimaryMult * Sensitivity
+                    _points(_pointIndex).XPriLimits.Upper = _parameters.Mean(Phase) + LimitWidth
+                    _points(_pointIndex).XPriLimits.Lower = _parameters.Mean(Phase) - LimitWidth
+                    MathHelper.Update(_points(_pointIndex).XPriLimits.Upper, XLimitsMin, XLimitsMax)
+                    MathHelper.Update(_points(_pointIndex).XPriLimits.Lower, XLimitsMin, XLimitsMax)
                 End If
                 If _parameters.SecondaryFlag = 1 Then
-                    Humidity = _parameters.SecondaryMult * Sensitivity
-                    _points(_pointIndex).XSecLimits.Upper = _parameters.Mean(Phase) + Humidity
-                    _points(_pointIndex).XSecLimits.Lower = _parameters.Mean(Phase) - Humidity
-                    MathHelper.Update(_points(_pointIndex).XSecLimits.Upper, Drift, Ramp)
-                    MathHelper.Update(_points(_pointIndex).XSecLimits.Lower, Drift, Ramp)
+                    LimitWidth = _parameters.SecondaryMult * Sensitivity
+                    _points(_pointIndex).XSecLimits.Upper = _parameters.Mean(Phase) + LimitWidth
+                    _points(_pointIndex).XSecLimits.Lower = _parameters.Mean(Phase) - LimitWidth
+                    MathHelper.Update(_points(_pointIndex).XSecLimits.Upper, XLimitsMin, XLimitsMax)
+                    MathHelper.Update(_points(_pointIndex).XSecLimits.Lower, XLimitsMin, XLimitsMax)
                 End If
                 ' Mean(Phase) is overwritten here with the spread-chart center. The mean-chart
                 ' limits above must be computed first, and after the loop Mean holds the spread
@@ -169,28 +169,28 @@ Partial Friend NotInheritable Class ControlChartBuilder
                     Sensitivity = MaxValue * CorrelationMatrix(Phase, Mode)
                 End If
                 If _parameters.PrimaryFlag = 1 Then
-                    Humidity = _parameters.PrimaryMult * Sensitivity
-                    _points(_pointIndex).Rprilimits.Upper = _parameters.Mean(Phase) + Humidity
+                    LimitWidth = _parameters.PrimaryMult * Sensitivity
+                    _points(_pointIndex).Rprilimits.Upper = _parameters.Mean(Phase) + LimitWidth
                     ' A spread cannot be negative, so a lower limit below zero is clamped. For
                     ' example, a center of 2 and a half-width of 3 give 0, not -1.
-                    If _parameters.Mean(Phase) - Humidity < 0 Then
+                    If _parameters.Mean(Phase) - LimitWidth < 0 Then
                         _points(_pointIndex).Rprilimits.Lower = 0
                     Else
-                        _points(_pointIndex).Rprilimits.Lower = _parameters.Mean(Phase) - Humidity
+                        _points(_pointIndex).Rprilimits.Lower = _parameters.Mean(Phase) - LimitWidth
                     End If
-                    MathHelper.Update(_points(_pointIndex).Rprilimits.Upper, MeanY, MeanX)
-                    MathHelper.Update(_points(_pointIndex).Rprilimits.Lower, MeanY, MeanX)
+                    MathHelper.Update(_points(_pointIndex).Rprilimits.Upper, RLimitsMin, RLimitsMax)
+                    MathHelper.Update(_points(_pointIndex).Rprilimits.Lower, RLimitsMin, RLimitsMax)
                 End If
                 If _parameters.SecondaryFlag = 1 Then
-                    Humidity = _parameters.SecondaryMult * Sensitivity
-                    _points(_pointIndex).RSecLimits.Upper = _parameters.Mean(Phase) + Humidity
-                    If _parameters.Mean(Phase) - Humidity < 0 Then
+                    LimitWidth = _parameters.SecondaryMult * Sensitivity
+                    _points(_pointIndex).RSecLimits.Upper = _parameters.Mean(Phase) + LimitWidth
+                    If _parameters.Mean(Phase) - LimitWidth < 0 Then
                         _points(_pointIndex).RSecLimits.Lower = 0
                     Else
-                        _points(_pointIndex).RSecLimits.Lower = _parameters.Mean(Phase) - Humidity
+                        _points(_pointIndex).RSecLimits.Lower = _parameters.Mean(Phase) - LimitWidth
                     End If
-                    MathHelper.Update(_points(_pointIndex).RSecLimits.Upper, MeanY, MeanX)
-                    MathHelper.Update(_points(_pointIndex).RSecLimits.Lower, MeanY, MeanX)
+                    MathHelper.Update(_points(_pointIndex).RSecLimits.Upper, RLimitsMin, RLimitsMax)
+                    MathHelper.Update(_points(_pointIndex).RSecLimits.Lower, RLimitsMin, RLimitsMax)
                 End If
             End If
         Next _pointIndex

@@ -16,15 +16,15 @@ Partial Friend NotInheritable Class ControlChartBuilder
             For Iteration = 1 To RowSpan
                   If _parameters.MaxCount > 1 Then
                         If _parameters.RangeChart = 0 Then
-                              ' Lower is the upper cut-off for a subgroup's range, or for its
+                              ' SpreadCutoff is the upper cut-off for a subgroup's range, or for its
                               ' standard deviation when RangeChart is not 0. Subgroups above it
                               ' are dropped.
-                              Lower = ChartStats(Phase, Mode) * (Mean + Norm * _parameters.ThirdMeanConstant)
+                              SpreadCutoff = ChartStats(Phase, Mode) * (Mean + Norm * _parameters.ThirdMeanConstant)
                         Else
-                              Lower = ChartStats(Phase, Mode) * (MinY + Norm * _parameters.FirstMeanConstant)
+                              SpreadCutoff = ChartStats(Phase, Mode) * (MinY + Norm * _parameters.FirstMeanConstant)
                         End If
                   Else
-                        Lower = ChartStats(Phase, Mode) * (Mean + Norm * _parameters.ThirdMeanConstant)
+                        SpreadCutoff = ChartStats(Phase, Mode) * (Mean + Norm * _parameters.ThirdMeanConstant)
                   End If
                   MajorTicks = 0
                   Epsilon = 0
@@ -35,8 +35,8 @@ Partial Friend NotInheritable Class ControlChartBuilder
                   ' The limits are the centre plus or minus Norm times sigma over the square root
                   ' of the subgroup size. For example, a centre of 10, Norm 3, sigma 2 and size 4
                   ' give limits of 7 to 13.
-                  Resolution = ErrorMatrix(Phase, 1) + Norm * ChartStats(Phase, Mode) / Lambda
-                  Tension = ErrorMatrix(Phase, 1) - Norm * ChartStats(Phase, Mode) / Lambda
+                  UpperTrimLimit = ErrorMatrix(Phase, 1) + Norm * ChartStats(Phase, Mode) / Lambda
+                  LowerTrimLimit = ErrorMatrix(Phase, 1) - Norm * ChartStats(Phase, Mode) / Lambda
                   ColumnSpan = 0
                   Gradient = 0
                   CountTotal = 0
@@ -44,7 +44,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                         ' This marker means no in-limit value has been seen yet. The first
                         ' in-limit value in the segment only seeds the moving range and is not
                         ' added to the totals.
-                        Damping = -1.7E+308
+                        PreviousXbar = -1.7E+308
                         For _pointIndex = 1 To _parameters.obscount
                               ' Every 1000 points this yields to the UI and logs progress.
                               If _pointIndex Mod 1000 = 0 Then
@@ -52,13 +52,13 @@ Partial Friend NotInheritable Class ControlChartBuilder
                                     RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & CStr(_pointIndex))
                               End If
                               If Phase = _points(_pointIndex).Segment Then
-                                    Stress = _points(_pointIndex).xbar
-                                    If _points(_pointIndex).xbar >= Tension And _points(_pointIndex).xbar <= Resolution Then
+                                    CurrentXbar = _points(_pointIndex).xbar
+                                    If _points(_pointIndex).xbar >= LowerTrimLimit And _points(_pointIndex).xbar <= UpperTrimLimit Then
                                           ' For single values, Epsilon sums the moving ranges
                                           ' between in-limit values that follow each other.
-                                          If Not (Damping = -1.7E+308) And Not (Stress = -1.7E+308) Then
+                                          If Not (PreviousXbar = -1.7E+308) And Not (CurrentXbar = -1.7E+308) Then
                                                 MajorTicks += 1
-                                                Epsilon += Math.Abs(Damping - Stress)
+                                                Epsilon += Math.Abs(PreviousXbar - CurrentXbar)
                                                 ColumnSpan += 1
                                                 Gradient += _points(_pointIndex).xbar * _points(_pointIndex).Count
                                                 CountTotal += _points(_pointIndex).Count
@@ -72,13 +72,13 @@ Partial Friend NotInheritable Class ControlChartBuilder
                                                 Gain += _points(_pointIndex).SsTotalCount
                                           End If
                                     Else
-                                          ' An out-of-limit value is marked so that Damping keeps
+                                          ' An out-of-limit value is marked so that PreviousXbar keeps
                                           ' the last in-limit value. The next moving range then
                                           ' skips over the dropped point.
-                                          Stress = -1.7E+308
+                                          CurrentXbar = -1.7E+308
                                     End If
-                                    If Stress <> -1.7E+308 Then
-                                          Damping = Stress
+                                    If CurrentXbar <> -1.7E+308 Then
+                                          PreviousXbar = CurrentXbar
                                     End If
                               End If
                         Next
@@ -90,11 +90,11 @@ Partial Friend NotInheritable Class ControlChartBuilder
                               End If
                               If Phase = _points(_pointIndex).Segment Then
                                     If _parameters.RangeChart = 0 Then
-                                          Angle = _points(_pointIndex).Range
+                                          SpreadValue = _points(_pointIndex).Range
                                     Else
-                                          Angle = _points(_pointIndex).StandardDeviation
+                                          SpreadValue = _points(_pointIndex).StandardDeviation
                                     End If
-                                    If Angle > -1.7E+308 AndAlso Angle <= Lower AndAlso (_points(_pointIndex).xbar >= Tension And _points(_pointIndex).xbar <= Resolution) Then
+                                    If SpreadValue > -1.7E+308 AndAlso SpreadValue <= SpreadCutoff AndAlso (_points(_pointIndex).xbar >= LowerTrimLimit And _points(_pointIndex).xbar <= UpperTrimLimit) Then
                                           MajorTicks += 1
                                           Epsilon += _points(_pointIndex).Range
                                           If _points(_pointIndex).StandardDeviation > 0 Then
@@ -152,11 +152,11 @@ Partial Friend NotInheritable Class ControlChartBuilder
             ' Single values are re-estimated from the raw rows. This starts again from the base
             ' sigma and mean, not from the trimmed values above.
             If _parameters.MaxCount = 1 Then
-                  Density = BaseValues(Phase, 1)
-                  Porosity = BaseMeans(Phase, 1)
+                  TrimSigma = BaseValues(Phase, 1)
+                  TrimCenter = BaseMeans(Phase, 1)
                   For Iteration = 1 To RowSpan
-                        Resolution = Porosity + Norm * Density
-                        Tension = Porosity - Norm * Density
+                        UpperTrimLimit = TrimCenter + Norm * TrimSigma
+                        LowerTrimLimit = TrimCenter - Norm * TrimSigma
                         YValues(Phase) = 0
                         ZValues(Phase) = 0
                         XValues(Phase) = 0
@@ -169,11 +169,11 @@ Partial Friend NotInheritable Class ControlChartBuilder
                                     ' The row's values go into RowValues. The measured variable is
                                     ' the one at SampleValues(1).VarNo.
                                     ExportHelpers.ApplyRowValues(_points(_pointIndex).Row, _parameters.NumVars, SampleValues, RowValues, Flags)
-                                    Gravity = CDbl(RowValues(SampleValues(1).VarNo))
-                                    If Gravity >= Tension And Gravity <= Resolution Then
+                                    CellValue = CDbl(RowValues(SampleValues(1).VarNo))
+                                    If CellValue >= LowerTrimLimit And CellValue <= UpperTrimLimit Then
                                           XValues(Phase) += 1
-                                          ZValues(Phase) += Gravity
-                                          YValues(Phase) += Gravity * Gravity
+                                          ZValues(Phase) += CellValue
+                                          YValues(Phase) += CellValue * CellValue
                                     End If
                               End If
                         Next
@@ -189,10 +189,10 @@ Partial Friend NotInheritable Class ControlChartBuilder
                               ' The sample deviation is divided by the unbiasing constant for the
                               ' number of values kept.
                               MinX = MathHelper2.UnbiasingConstant(XValues(Phase))
-                              Density = Dispersion / MinX
-                              Porosity = ZValues(Phase)
-                              ErrorMatrix(Phase, 1) = Porosity
-                              ChartStats(Phase, 1) = Density
+                              TrimSigma = Dispersion / MinX
+                              TrimCenter = ZValues(Phase)
+                              ErrorMatrix(Phase, 1) = TrimCenter
+                              ChartStats(Phase, 1) = TrimSigma
                               SdStats(Phase, 1) = Dispersion
                         Else
                               ErrorMatrix(Phase, 1) = 0

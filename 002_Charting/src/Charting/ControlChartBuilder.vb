@@ -71,8 +71,8 @@ Namespace Charting
 		Private Coefficient As Double
 		Private Correlation As Double
 		Private Weight As Double
-		Private Deviation As Double
-		Private Cutoff As Double
+		Private ValueMax As Double
+		Private ValueMin As Double
 		Private SampleSize As Integer
 		Private GroupCount As Integer
 		Private GroupIndices() As Integer
@@ -106,8 +106,8 @@ Namespace Charting
 		Private Cycle As Integer
 		Private _lastRow As Integer
 		Private Index As Integer
-		Private Tension As Double
-		Private Damping As Double
+		Private LowerTrimLimit As Double
+		Private PreviousXbar As Double
 		Private PrimaryFactors() As FactorType
 		Private SecondaryFactors() As FactorType
 		Private TertiaryFactors() As FactorType
@@ -227,17 +227,17 @@ Namespace Charting
 		Private GridCells(,) As Object
 		Private EnabledFlags() As Boolean
 		Private Capacity As Integer
-		Private Lower As Double
-		Private Upper As Double
-		Private Midpoint As Double
+		Private SpreadCutoff As Double
+		Private RangePlotMax As Double
+		Private RangePlotMin As Double
 		Private Sequence As Integer
 		Private Samples() As Double
 		Private Matrix(,) As Double
 		Private CovarianceMatrix(,) As Double
 		Private Epsilon As Double
 		Private ProjectionMatrix(,) As Double
-		Private MeanX As Double
-		Private MeanY As Double
+		Private RLimitsMax As Double
+		Private RLimitsMin As Double
 		Private Buckets As Integer
 		Private Norm As Double
 		Private Pivot As Integer
@@ -258,10 +258,10 @@ Namespace Charting
 		Private DistanceMatrix(,) As Double
 		Private Radian As Double
 		Private SdStats(,) As Double
-		Private Translation As Double
-		Private Elasticity As Double
-		Private Inertia As Double
-		Private Viscosity As Double
+		Private SdMax As Double
+		Private SdMin As Double
+		Private SecondaryLower As Double
+		Private SecondaryUpper As Double
 		Private SectionCount As Integer
 		Private SectionList() As SectionListType
 		Private Phase As Integer
@@ -274,7 +274,7 @@ Namespace Charting
 		Private ScatterPlots() As ScatterPlotType
 		Private Label As String
 		Private ScatterBuilder As ScatPlotMakeType
-		Private Angle As Double
+		Private SpreadValue As Double
 		Private Gains() As Double
 		Private Biases() As Double
 		Private Thresholds() As Double
@@ -292,15 +292,15 @@ Namespace Charting
 		Private Displacement As Double
 		Private Timeline() As Double
 		Private Shift As Double
-		Private Pressure As Double
-		Private RangeB As Double
-		Private Humidity As Double
-		Private Density As Double
-		Private Porosity As Double
+		Private ShapiroW As Double
+		Private ShapiroProb As Double
+		Private LimitWidth As Double
+		Private TrimSigma As Double
+		Private TrimCenter As Double
 		Private Codes() As Integer
-		Private Resolution As Double
+		Private UpperTrimLimit As Double
 		Private Ordinal As Integer
-		Private Stress As Double
+		Private CurrentXbar As Double
 		Private Marker As Integer
 		Private Factors() As FactorType
 		Private VariableInfo As VarInfoType
@@ -308,24 +308,24 @@ Namespace Charting
 		Private ReferenceValues() As ValueModule.ValueType
 		Private Keywords() As String
 		Private Aliases() As String
-		Private Gravity As Double
+		Private CellValue As Double
 		Private BinBoundary As Double
 		Private BinUpperBoundary As Double
-		Private Compliance As Double
-		Private Conductance As Double
-		Private Resistance As Double
+		Private SubgroupMean As Double
+		Private MeanPlotMax As Double
+		Private MeanPlotMin As Double
 		Private BaseMeans(,) As Double
 		Private MeanTable(,) As Double
 		Private ErrorMatrix(,) As Double
 		Private Revision As Integer
 		Private CapturedValues() As Double
-		Private Ceiling As Double
+		Private AxisLimitWidth As Double
 		Private Attributes() As Object
 		Private Bucket As Integer
-		Private Ramp As Double
-		Private Drift As Double
-		Private Noise As Double
-		Private Signal As Double
+		Private XLimitsMax As Double
+		Private XLimitsMin As Double
+		Private SubgroupMax As Double
+		Private SubgroupMin As Double
 		Private Quantiles() As Double
 		Private Percentiles() As Double
 		Private Units() As String
