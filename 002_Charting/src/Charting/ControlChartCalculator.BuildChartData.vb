@@ -23,79 +23,79 @@ Partial Friend NotInheritable Class ControlChartCalculator
             FillOutputTable()
             _chartParams.NumVars = _chartParams.SubgroupSize
         End If
-        ' Arrays are sized Length + 1 so segments index from 1. In the second dimension, column 0
+        ' Arrays are sized SegmentCount + 1 so segments index from 1. In the second dimension, column 0
         ' holds the fixed or chosen value and 1-3 the computed estimates.
-        Length = _chartParams.CalcRows.NumSegments
-        Zs = New Double(Length) {}
-        Xs = New Double(Length) {}
-        Ys = New Double(Length) {}
-        Ids = New Integer(Length) {}
-        Coefficients = New Double(Length) {}
-        CoefficientTable = New Double(Length, 3) {}
-        Covariance = New Double(Length, 3) {}
-        Inverse = New Double(Length, 3) {}
-        Vector = New Double(Length) {}
-        SecondaryCoefficients = New Double(Length, 3) {}
-        Jacobian = New Double(Length, 3) {}
-        Hessian = New Double(Length, 3) {}
-        Plane = New Double(Length, 3) {}
-        Volume = New Double(Length, 3) {}
-        Samples = New Double(Length) {}
-        Abscissa = New Double(Length) {}
-        Ordinate = New Double(Length) {}
+        SegmentCount = _chartParams.CalcRows.NumSegments
+        Zs = New Double(SegmentCount) {}
+        Xs = New Double(SegmentCount) {}
+        Ys = New Double(SegmentCount) {}
+        Ids = New Integer(SegmentCount) {}
+        Coefficients = New Double(SegmentCount) {}
+        CoefficientTable = New Double(SegmentCount, 3) {}
+        Covariance = New Double(SegmentCount, 3) {}
+        Inverse = New Double(SegmentCount, 3) {}
+        Vector = New Double(SegmentCount) {}
+        SecondaryCoefficients = New Double(SegmentCount, 3) {}
+        Jacobian = New Double(SegmentCount, 3) {}
+        Hessian = New Double(SegmentCount, 3) {}
+        SegmentSigmas = New Double(SegmentCount, 3) {}
+        Volume = New Double(SegmentCount, 3) {}
+        Samples = New Double(SegmentCount) {}
+        Abscissa = New Double(SegmentCount) {}
+        Ordinate = New Double(SegmentCount) {}
         If Level = 1 Then
-            Surface = New Double(Length, 3) {}
-            Transform = New Double(Length, 3) {}
+            Surface = New Double(SegmentCount, 3) {}
+            Transform = New Double(SegmentCount, 3) {}
         End If
-        Errors = New Double(Length) {}
-        Weights = New Double(Length) {}
-        MeanTable = New Double(Length, 3) {}
-        Reflection = New Double(Length, 3) {}
-        Groups = New Integer(Length) {}
-        Slots = New Integer(Length) {}
+        Errors = New Double(SegmentCount) {}
+        Weights = New Double(SegmentCount) {}
+        MeanTable = New Double(SegmentCount, 3) {}
+        Reflection = New Double(SegmentCount, 3) {}
+        Groups = New Integer(SegmentCount) {}
+        Slots = New Integer(SegmentCount) {}
         Frequencies = New Double(_chartParams.NumVars) {}
-        _chartParams.mincount = New Integer(Length) {}
-        _chartParams.XCenter = New Double(Length) {}
-        _chartParams.XSigma = New Double(Length) {}
-        _chartParams.arbar = New Double(Length) {}
-        _chartParams.axbar = New Double(Length) {}
-        _chartParams.brbar = New Double(Length) {}
-        _chartParams.bxbar = New Double(Length) {}
-        _chartParams.rcenter = New Double(Length) {}
-        _chartParams.rsigma = New Double(Length) {}
-        _chartParams.Mean = New Double(Length) {}
-        _chartParams.Sigma = New Double(Length) {}
-        _chartParams.capcount = New Double(Length) {}
-        _chartParams.cl3Lower = New Double(Length) {}
-        _chartParams.cl3upper = New Double(Length) {}
-        _chartParams.cl4lower = New Double(Length) {}
-        _chartParams.cl4upper = New Double(Length) {}
-        _chartParams.PrcntUs = New Object(Length) {}
-        _chartParams.PrcntLs = New Object(Length) {}
-        _chartParams.bin = New ChartDataModule.LimitsType(Length, 7) {}
-        _chartParams.bincount = New Double(Length, 7) {}
-        _chartParams.cpk1 = New Object(Length) {}
-        _chartParams.cpk2 = New Object(Length) {}
-        _chartParams.cpk = New Object(Length) {}
-        _chartParams.CpValues = New Object(Length) {}
-        _chartParams.ztarget = New Object(Length) {}
-        _chartParams.zlower = New Object(Length) {}
-        _chartParams.zupper = New Object(Length) {}
-        _chartParams.cpLower = New Object(Length) {}
-        _chartParams.cpUpper = New Object(Length) {}
-        _chartParams.cpkLower = New Object(Length) {}
-        _chartParams.cpkUpper = New Object(Length) {}
-        _chartParams.Freq = New Integer(Length, 10) {}
-        _chartParams.xbarLow = New Double(Length) {}
-        _chartParams.xbarUp = New Double(Length) {}
-        _chartParams.sbarLow = New Double(Length) {}
-        _chartParams.sbarUp = New Double(Length) {}
-        _chartParams.rbarLow = New Double(Length) {}
-        _chartParams.rbarUp = New Double(Length) {}
-        _chartParams.Count = New Integer(Length) {}
-        Tags = New Integer(Length) {}
-        Permutation = New Integer(Length) {}
-        Ranks = New Integer(Length) {}
+        _chartParams.mincount = New Integer(SegmentCount) {}
+        _chartParams.XCenter = New Double(SegmentCount) {}
+        _chartParams.XSigma = New Double(SegmentCount) {}
+        _chartParams.arbar = New Double(SegmentCount) {}
+        _chartParams.axbar = New Double(SegmentCount) {}
+        _chartParams.brbar = New Double(SegmentCount) {}
+        _chartParams.bxbar = New Double(SegmentCount) {}
+        _chartParams.rcenter = New Double(SegmentCount) {}
+        _chartParams.rsigma = New Double(SegmentCount) {}
+        _chartParams.Mean = New Double(SegmentCount) {}
+        _chartParams.Sigma = New Double(SegmentCount) {}
+        _chartParams.capcount = New Double(SegmentCount) {}
+        _chartParams.cl3Lower = New Double(SegmentCount) {}
+        _chartParams.cl3upper = New Double(SegmentCount) {}
+        _chartParams.cl4lower = New Double(SegmentCount) {}
+        _chartParams.cl4upper = New Double(SegmentCount) {}
+        _chartParams.PrcntUs = New Object(SegmentCount) {}
+        _chartParams.PrcntLs = New Object(SegmentCount) {}
+        _chartParams.bin = New ChartDataModule.LimitsType(SegmentCount, 7) {}
+        _chartParams.bincount = New Double(SegmentCount, 7) {}
+        _chartParams.cpk1 = New Object(SegmentCount) {}
+        _chartParams.cpk2 = New Object(SegmentCount) {}
+        _chartParams.cpk = New Object(SegmentCount) {}
+        _chartParams.CpValues = New Object(SegmentCount) {}
+        _chartParams.ztarget = New Object(SegmentCount) {}
+        _chartParams.zlower = New Object(SegmentCount) {}
+        _chartParams.zupper = New Object(SegmentCount) {}
+        _chartParams.cpLower = New Object(SegmentCount) {}
+        _chartParams.cpUpper = New Object(SegmentCount) {}
+        _chartParams.cpkLower = New Object(SegmentCount) {}
+        _chartParams.cpkUpper = New Object(SegmentCount) {}
+        _chartParams.Freq = New Integer(SegmentCount, 10) {}
+        _chartParams.xbarLow = New Double(SegmentCount) {}
+        _chartParams.xbarUp = New Double(SegmentCount) {}
+        _chartParams.sbarLow = New Double(SegmentCount) {}
+        _chartParams.sbarUp = New Double(SegmentCount) {}
+        _chartParams.rbarLow = New Double(SegmentCount) {}
+        _chartParams.rbarUp = New Double(SegmentCount) {}
+        _chartParams.Count = New Integer(SegmentCount) {}
+        Tags = New Integer(SegmentCount) {}
+        Permutation = New Integer(SegmentCount) {}
+        Ranks = New Integer(SegmentCount) {}
         Seed = 1000
         Exposure = 0
         Residual = New Double(Seed) {}
@@ -103,14 +103,14 @@ Partial Friend NotInheritable Class ControlChartCalculator
         ' UpdateRange call replaces both. -1.7E+308 also marks "no value" in later fields.
         Bias = 1.7E+308
         MaxUpper = -1.7E+308
-        Mass = Bias
-        MaxSpecLimit = MaxUpper
+        MeanPlotMin = Bias
+        MeanPlotMax = MaxUpper
         Learning = 1.7E+308
         Momentum = -1.7E+308
         ' mincount starts at the largest possible count, so the smallest count seen in a segment
         ' replaces it.
-        For RowIndex = 1 To Length
-            _chartParams.mincount(RowIndex) = _chartParams.NumVars
+        For SegmentIndex = 1 To SegmentCount
+            _chartParams.mincount(SegmentIndex) = _chartParams.NumVars
         Next
         _chartParams.MaxCount = 0
         PValue = -1.7E+308
@@ -136,14 +136,14 @@ Partial Friend NotInheritable Class ControlChartCalculator
                 ' Skipped rows take no observation number.
                 If Sequence < _chartParams.SubgroupSize Then
                     _chartParams.obscount += 1
-                    RenderHeight = _chartParams.obscount
+                    SubgroupIndex = _chartParams.obscount
                     _subgroups(_chartParams.obscount).Row = i
                     _subgroups(_chartParams.obscount).Segment = -1
                     ' Each row gets the last segment whose rFirst is at or before it: positive
                     ' when the row is inside that segment's RLast, negative when it lies past it,
                     ' and -1 when no segment starts at or before it. With segments 1 = rows 1-50
                     ' and 2 = rows 51-100, row 75 ends as 2 and row 120 as -2. Every segment total
-                    ' below is guarded by RowIndex > 0, so rows with a negative segment are
+                    ' below is guarded by SegmentIndex > 0, so rows with a negative segment are
                     ' charted but never enter a segment's estimates.
                     For PageNumber = 1 To _chartParams.CalcRows.NumSegments
                         If _chartParams.CalcRows.rFirst(PageNumber) <= i Then
@@ -154,7 +154,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
                             End If
                         End If
                     Next
-                    RowIndex = _subgroups(_chartParams.obscount).Segment
+                    SegmentIndex = _subgroups(_chartParams.obscount).Segment
                     _subgroups(_chartParams.obscount).Missing = Sequence
                     If _chartParams.LabelVar > 0 Then
                         Title = CStr(Grid(i, _chartParams.SubgroupSize + 1))
@@ -180,7 +180,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
                     Lift = 0.0R
                     Humidity = 1.7E+308
                     Density = -1.7E+308
-                    ReDim Preserve _subgroups(RenderHeight).RawData(_chartParams.NumVars)
+                    ReDim Preserve _subgroups(SubgroupIndex).RawData(_chartParams.NumVars)
                     For PageNumber = 1 To _chartParams.NumVars
                         If Masks(PageNumber) = False Then
                             Pivot = CDbl(Arguments(PageNumber))
@@ -191,95 +191,95 @@ Partial Friend NotInheritable Class ControlChartCalculator
                             MathHelper.UpdateRange(Pivot, Humidity, Density)
                             Lift += Frequencies(PageNumber)
                             FontSize += 1
-                            _subgroups(RenderHeight).RawData(FontSize) = Pivot
+                            _subgroups(SubgroupIndex).RawData(FontSize) = Pivot
                         End If
                     Next
-                    _subgroups(RenderHeight).NumRawData = FontSize
-                    ReDim Preserve _subgroups(RenderHeight).RawData(FontSize)
+                    _subgroups(SubgroupIndex).NumRawData = FontSize
+                    ReDim Preserve _subgroups(SubgroupIndex).RawData(FontSize)
                     ' This is the spread of the present values in this row; a single value gives
                     ' 0.
-                    _subgroups(RenderHeight).Range = Density - Humidity
-                    If RowIndex > 0 Then
-                        _chartParams.Count(RowIndex) += 1
-                        Ids(RowIndex) += FontSize
-                        MeanTable(RowIndex, 1) += Lift
-                        Coefficients(RowIndex) += _subgroups(RenderHeight).Range
+                    _subgroups(SubgroupIndex).Range = Density - Humidity
+                    If SegmentIndex > 0 Then
+                        _chartParams.Count(SegmentIndex) += 1
+                        Ids(SegmentIndex) += FontSize
+                        MeanTable(SegmentIndex, 1) += Lift
+                        Coefficients(SegmentIndex) += _subgroups(SubgroupIndex).Range
                     End If
-                    _subgroups(RenderHeight).Count = FontSize
+                    _subgroups(SubgroupIndex).Count = FontSize
                     Lift /= FontSize
-                    _subgroups(RenderHeight).xbar = Lift
+                    _subgroups(SubgroupIndex).xbar = Lift
                     ' The moving-average and EWMA fields start at the -1.7E+308 sentinel; ShowMA
                     ' and ShowEwmaXbar fill the same fields.
                     If _chartParams.ShowMA = 1 Then
-                        _subgroups(RenderHeight).Ewmaxbar = -1.7E+308
-                        _subgroups(RenderHeight).ExLimits.Upper = -1.7E+308
-                        _subgroups(RenderHeight).ExLimits.Lower = -1.7E+308
+                        _subgroups(SubgroupIndex).Ewmaxbar = -1.7E+308
+                        _subgroups(SubgroupIndex).ExLimits.Upper = -1.7E+308
+                        _subgroups(SubgroupIndex).ExLimits.Lower = -1.7E+308
                     End If
                     If _chartParams.ShowEwmaXbar = 1 Then
-                        _subgroups(RenderHeight).Ewmaxbar = -1.7E+308
-                        _subgroups(RenderHeight).ExLimits.Upper = -1.7E+308
-                        _subgroups(RenderHeight).ExLimits.Lower = -1.7E+308
+                        _subgroups(SubgroupIndex).Ewmaxbar = -1.7E+308
+                        _subgroups(SubgroupIndex).ExLimits.Upper = -1.7E+308
+                        _subgroups(SubgroupIndex).ExLimits.Lower = -1.7E+308
                     End If
                     If _chartParams.ShowEwmaR = 1 Then
-                        _subgroups(RenderHeight).EwmaRbar = -1.7E+308
-                        _subgroups(RenderHeight).ErLimits.Upper = -1.7E+308
-                        _subgroups(RenderHeight).ErLimits.Lower = -1.7E+308
+                        _subgroups(SubgroupIndex).EwmaRbar = -1.7E+308
+                        _subgroups(SubgroupIndex).ErLimits.Upper = -1.7E+308
+                        _subgroups(SubgroupIndex).ErLimits.Lower = -1.7E+308
                     End If
-                    MathHelper.UpdateRange(_subgroups(RenderHeight).Range, Bias, MaxUpper)
-                    MathHelper.UpdateRange(_subgroups(RenderHeight).xbar, Mass, MaxSpecLimit)
-                    If FontSize > 0 And RowIndex > 0 AndAlso FontSize < _chartParams.mincount(RowIndex) Then
-                        _chartParams.mincount(RowIndex) = FontSize
+                    MathHelper.UpdateRange(_subgroups(SubgroupIndex).Range, Bias, MaxUpper)
+                    MathHelper.UpdateRange(_subgroups(SubgroupIndex).xbar, MeanPlotMin, MeanPlotMax)
+                    If FontSize > 0 And SegmentIndex > 0 AndAlso FontSize < _chartParams.mincount(SegmentIndex) Then
+                        _chartParams.mincount(SegmentIndex) = FontSize
                     End If
                     If FontSize > _chartParams.MaxCount Then _chartParams.MaxCount = FontSize
-                    If RowIndex > 0 AndAlso FontSize > Tags(RowIndex) Then
-                        Tags(RowIndex) = FontSize
+                    If SegmentIndex > 0 AndAlso FontSize > Tags(SegmentIndex) Then
+                        Tags(SegmentIndex) = FontSize
                     End If
-                    If RowIndex > 0 Then
-                        Slots(RowIndex) += 1
+                    If SegmentIndex > 0 Then
+                        Slots(SegmentIndex) += 1
                     End If
                     If FontSize > 1 Then
-                        If RowIndex > 0 Then Groups(RowIndex) += 1
+                        If SegmentIndex > 0 Then Groups(SegmentIndex) += 1
                         RowCount = 0
-                        _subgroups(RenderHeight).StandardDeviation = 0.0R
+                        _subgroups(SubgroupIndex).StandardDeviation = 0.0R
                         For PageNumber = 1 To _chartParams.NumVars
                             If Masks(PageNumber) = False Then
                                 Deviation = Frequencies(PageNumber) - Lift
                                 Deviation *= Deviation
-                                _subgroups(RenderHeight).SSTotal += Deviation
-                                If RowIndex > 0 Then
-                                    Abscissa(RowIndex) += Deviation
+                                _subgroups(SubgroupIndex).SSTotal += Deviation
+                                If SegmentIndex > 0 Then
+                                    Abscissa(SegmentIndex) += Deviation
                                 End If
-                                _subgroups(RenderHeight).StandardDeviation += Deviation
+                                _subgroups(SubgroupIndex).StandardDeviation += Deviation
                                 If RowCount = 1 Then
-                                    _subgroups(RenderHeight).SsTotalCount += 1
-                                    If RowIndex > 0 Then
-                                        Ordinate(RowIndex) += 1.0R
+                                    _subgroups(SubgroupIndex).SsTotalCount += 1
+                                    If SegmentIndex > 0 Then
+                                        Ordinate(SegmentIndex) += 1.0R
                                     End If
                                 End If
                                 RowCount = 1
                             End If
                         Next
-                        If _subgroups(RenderHeight).StandardDeviation > 0.0R Then
+                        If _subgroups(SubgroupIndex).StandardDeviation > 0.0R Then
                             ' This is the sample standard deviation with n - 1. Values 2, 4, 6
                             ' give mean 4, squares sum 8 and s = sqrt(8 / 2) = 2.
-                            _subgroups(RenderHeight).StandardDeviation = Sqrt(_subgroups(RenderHeight).StandardDeviation / (FontSize - 1))
-                            If RowIndex > 0 Then
-                                Weights(RowIndex) += _subgroups(RenderHeight).StandardDeviation * _subgroups(RenderHeight).StandardDeviation * (FontSize - 1)
-                                Errors(RowIndex) += FontSize - 1
+                            _subgroups(SubgroupIndex).StandardDeviation = Sqrt(_subgroups(SubgroupIndex).StandardDeviation / (FontSize - 1))
+                            If SegmentIndex > 0 Then
+                                Weights(SegmentIndex) += _subgroups(SubgroupIndex).StandardDeviation * _subgroups(SubgroupIndex).StandardDeviation * (FontSize - 1)
+                                Errors(SegmentIndex) += FontSize - 1
                             End If
-                            MathHelper.UpdateRange(_subgroups(RenderHeight).StandardDeviation, Learning, Momentum)
-                            If RowIndex > 0 Then
-                                Vector(RowIndex) += _subgroups(RenderHeight).StandardDeviation
+                            MathHelper.UpdateRange(_subgroups(SubgroupIndex).StandardDeviation, Learning, Momentum)
+                            If SegmentIndex > 0 Then
+                                Vector(SegmentIndex) += _subgroups(SubgroupIndex).StandardDeviation
                             End If
                         End If
                     Else
                         ' Only the first column is checked, and Frequencies(1) is taken as the
                         ' single value.
                         If Masks(1) = False Then
-                            If RowIndex > 0 Then
-                                Xs(RowIndex) += 1
-                                Zs(RowIndex) += Frequencies(1)
-                                Ys(RowIndex) += Frequencies(1) * Frequencies(1)
+                            If SegmentIndex > 0 Then
+                                Xs(SegmentIndex) += 1
+                                Zs(SegmentIndex) += Frequencies(1)
+                                Ys(SegmentIndex) += Frequencies(1) * Frequencies(1)
                             End If
                         End If
                     End If
@@ -310,7 +310,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
                         End If
                         If Sequence < _chartParams.NumVars Then
                             _chartParams.obscount += 1
-                            RenderHeight = _chartParams.obscount
+                            SubgroupIndex = _chartParams.obscount
                             _subgroups(_chartParams.obscount).Row = Row
                             _subgroups(_chartParams.obscount).Segment = -1
                             For PageNumber = 1 To _chartParams.CalcRows.NumSegments
@@ -322,7 +322,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
                                     End If
                                 End If
                             Next
-                            RowIndex = _subgroups(_chartParams.obscount).Segment
+                            SegmentIndex = _subgroups(_chartParams.obscount).Segment
                             _subgroups(_chartParams.obscount).Missing = Sequence
                             If _chartParams.LabelVar > 0 Then
                                 Title = CStr(Arguments(_chartParams.LabelVar))
@@ -348,7 +348,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
                             Lift = 0.0R
                             Humidity = 1.7E+308
                             Density = -1.7E+308
-                            ReDim Preserve _subgroups(RenderHeight).RawData(_chartParams.NumVars)
+                            ReDim Preserve _subgroups(SubgroupIndex).RawData(_chartParams.NumVars)
                             For PageNumber = 1 To _chartParams.NumVars
                                 If Inputs(PageNumber).IsMissing = False Then
                                     ' VarNo maps chart variable PageNumber to its column in
@@ -359,83 +359,83 @@ Partial Friend NotInheritable Class ControlChartCalculator
                                     MathHelper.UpdateRange(Pivot, Humidity, Density)
                                     Lift += Frequencies(PageNumber)
                                     FontSize += 1
-                                    _subgroups(RenderHeight).RawData(FontSize) = Pivot
+                                    _subgroups(SubgroupIndex).RawData(FontSize) = Pivot
                                 End If
                             Next
-                            _subgroups(RenderHeight).NumRawData = FontSize
-                            ReDim Preserve _subgroups(RenderHeight).RawData(FontSize)
-                            _subgroups(RenderHeight).Range = Density - Humidity
-                            If RowIndex > 0 Then
-                                _chartParams.Count(RowIndex) += 1
-                                Ids(RowIndex) += FontSize
-                                MeanTable(RowIndex, 1) += Lift
-                                Coefficients(RowIndex) += _subgroups(RenderHeight).Range
+                            _subgroups(SubgroupIndex).NumRawData = FontSize
+                            ReDim Preserve _subgroups(SubgroupIndex).RawData(FontSize)
+                            _subgroups(SubgroupIndex).Range = Density - Humidity
+                            If SegmentIndex > 0 Then
+                                _chartParams.Count(SegmentIndex) += 1
+                                Ids(SegmentIndex) += FontSize
+                                MeanTable(SegmentIndex, 1) += Lift
+                                Coefficients(SegmentIndex) += _subgroups(SubgroupIndex).Range
                             End If
-                            _subgroups(RenderHeight).Count = FontSize
+                            _subgroups(SubgroupIndex).Count = FontSize
                             Lift /= FontSize
-                            _subgroups(RenderHeight).xbar = Lift
+                            _subgroups(SubgroupIndex).xbar = Lift
                             If _chartParams.ShowMA = 1 Then
-                                _subgroups(RenderHeight).Ewmaxbar = -1.7E+308
-                                _subgroups(RenderHeight).ExLimits.Upper = -1.7E+308
-                                _subgroups(RenderHeight).ExLimits.Lower = -1.7E+308
+                                _subgroups(SubgroupIndex).Ewmaxbar = -1.7E+308
+                                _subgroups(SubgroupIndex).ExLimits.Upper = -1.7E+308
+                                _subgroups(SubgroupIndex).ExLimits.Lower = -1.7E+308
                             End If
                             If _chartParams.ShowEwmaXbar = 1 Then
-                                _subgroups(RenderHeight).Ewmaxbar = -1.7E+308
-                                _subgroups(RenderHeight).ExLimits.Upper = -1.7E+308
-                                _subgroups(RenderHeight).ExLimits.Lower = -1.7E+308
+                                _subgroups(SubgroupIndex).Ewmaxbar = -1.7E+308
+                                _subgroups(SubgroupIndex).ExLimits.Upper = -1.7E+308
+                                _subgroups(SubgroupIndex).ExLimits.Lower = -1.7E+308
                             End If
                             If _chartParams.ShowEwmaR = 1 Then
-                                _subgroups(RenderHeight).EwmaRbar = -1.7E+308
-                                _subgroups(RenderHeight).ErLimits.Upper = -1.7E+308
-                                _subgroups(RenderHeight).ErLimits.Lower = -1.7E+308
+                                _subgroups(SubgroupIndex).EwmaRbar = -1.7E+308
+                                _subgroups(SubgroupIndex).ErLimits.Upper = -1.7E+308
+                                _subgroups(SubgroupIndex).ErLimits.Lower = -1.7E+308
                             End If
-                            MathHelper.UpdateRange(_subgroups(RenderHeight).Range, Bias, MaxUpper)
-                            MathHelper.UpdateRange(_subgroups(RenderHeight).xbar, Mass, MaxSpecLimit)
-                            If FontSize > 0 And RowIndex > 0 AndAlso FontSize < _chartParams.mincount(RowIndex) Then
-                                _chartParams.mincount(RowIndex) = FontSize
+                            MathHelper.UpdateRange(_subgroups(SubgroupIndex).Range, Bias, MaxUpper)
+                            MathHelper.UpdateRange(_subgroups(SubgroupIndex).xbar, MeanPlotMin, MeanPlotMax)
+                            If FontSize > 0 And SegmentIndex > 0 AndAlso FontSize < _chartParams.mincount(SegmentIndex) Then
+                                _chartParams.mincount(SegmentIndex) = FontSize
                             End If
                             If FontSize > _chartParams.MaxCount Then _chartParams.MaxCount = FontSize
-                            If RowIndex > 0 AndAlso FontSize > Tags(RowIndex) Then
-                                Tags(RowIndex) = FontSize
+                            If SegmentIndex > 0 AndAlso FontSize > Tags(SegmentIndex) Then
+                                Tags(SegmentIndex) = FontSize
                             End If
-                            If RowIndex > 0 Then
-                                Slots(RowIndex) += 1
+                            If SegmentIndex > 0 Then
+                                Slots(SegmentIndex) += 1
                             End If
                             If FontSize > 1 Then
-                                If RowIndex > 0 Then Groups(RowIndex) += 1
+                                If SegmentIndex > 0 Then Groups(SegmentIndex) += 1
                                 RowCount = 0
-                                _subgroups(RenderHeight).StandardDeviation = 0.0R
+                                _subgroups(SubgroupIndex).StandardDeviation = 0.0R
                                 For PageNumber = 1 To _chartParams.NumVars
                                     If Inputs(PageNumber).IsMissing = False Then
                                         Deviation = Frequencies(PageNumber) - Lift
                                         Deviation *= Deviation
-                                        _subgroups(RenderHeight).SSTotal += Deviation
-                                        If RowIndex > 0 Then Abscissa(RowIndex) += Deviation
-                                        _subgroups(RenderHeight).StandardDeviation += Deviation
+                                        _subgroups(SubgroupIndex).SSTotal += Deviation
+                                        If SegmentIndex > 0 Then Abscissa(SegmentIndex) += Deviation
+                                        _subgroups(SubgroupIndex).StandardDeviation += Deviation
                                         If RowCount = 1 Then
-                                            _subgroups(RenderHeight).SsTotalCount += 1
-                                            If RowIndex > 0 Then Ordinate(RowIndex) += 1.0R
+                                            _subgroups(SubgroupIndex).SsTotalCount += 1
+                                            If SegmentIndex > 0 Then Ordinate(SegmentIndex) += 1.0R
                                         End If
                                         RowCount = 1
                                     End If
                                 Next
-                                If _subgroups(RenderHeight).StandardDeviation > 0.0R Then
-                                    _subgroups(RenderHeight).StandardDeviation = Sqrt(_subgroups(RenderHeight).StandardDeviation / (FontSize - 1))
-                                    If RowIndex > 0 Then
-                                        Weights(RowIndex) += _subgroups(RenderHeight).StandardDeviation * _subgroups(RenderHeight).StandardDeviation * (FontSize - 1)
-                                        Errors(RowIndex) += FontSize - 1
+                                If _subgroups(SubgroupIndex).StandardDeviation > 0.0R Then
+                                    _subgroups(SubgroupIndex).StandardDeviation = Sqrt(_subgroups(SubgroupIndex).StandardDeviation / (FontSize - 1))
+                                    If SegmentIndex > 0 Then
+                                        Weights(SegmentIndex) += _subgroups(SubgroupIndex).StandardDeviation * _subgroups(SubgroupIndex).StandardDeviation * (FontSize - 1)
+                                        Errors(SegmentIndex) += FontSize - 1
                                     End If
-                                    MathHelper.UpdateRange(_subgroups(RenderHeight).StandardDeviation, Learning, Momentum)
-                                    If RowIndex > 0 Then
-                                        Vector(RowIndex) += _subgroups(RenderHeight).StandardDeviation
+                                    MathHelper.UpdateRange(_subgroups(SubgroupIndex).StandardDeviation, Learning, Momentum)
+                                    If SegmentIndex > 0 Then
+                                        Vector(SegmentIndex) += _subgroups(SubgroupIndex).StandardDeviation
                                     End If
                                 End If
                             Else
                                 If Inputs(1).IsMissing = False Then
-                                    If RowIndex > 0 Then
-                                        Xs(RowIndex) += 1
-                                        Zs(RowIndex) += Frequencies(1)
-                                        Ys(RowIndex) += Frequencies(1) * Frequencies(1)
+                                    If SegmentIndex > 0 Then
+                                        Xs(SegmentIndex) += 1
+                                        Zs(SegmentIndex) += Frequencies(1)
+                                        Ys(SegmentIndex) += Frequencies(1) * Frequencies(1)
                                     End If
                                 End If
                             End If
@@ -461,20 +461,20 @@ Partial Friend NotInheritable Class ControlChartCalculator
         ' GroupIds starts at Last and RankOrder at 0, so each ends as the lowest and highest row
         ' of a segment. Abs counts rows past a segment toward it as well.
         If Palette <> 0 Then
-            GroupIds = New Integer(Length) {}
-            For RowIndex = 1 To Length
-                GroupIds(RowIndex) = _chartParams.Last
+            GroupIds = New Integer(SegmentCount) {}
+            For SegmentIndex = 1 To SegmentCount
+                GroupIds(SegmentIndex) = _chartParams.Last
             Next
-            RankOrder = New Integer(Length) {}
-            For RenderHeight = 1 To _chartParams.obscount
-                RowIndex = Abs(_subgroups(RenderHeight).Segment)
-                If RowIndex > 0 Then
-                    Row = _subgroups(RenderHeight).Row
-                    If Row > RankOrder(RowIndex) Then
-                        RankOrder(RowIndex) = Row
+            RankOrder = New Integer(SegmentCount) {}
+            For SubgroupIndex = 1 To _chartParams.obscount
+                SegmentIndex = Abs(_subgroups(SubgroupIndex).Segment)
+                If SegmentIndex > 0 Then
+                    Row = _subgroups(SubgroupIndex).Row
+                    If Row > RankOrder(SegmentIndex) Then
+                        RankOrder(SegmentIndex) = Row
                     End If
-                    If Row < GroupIds(RowIndex) Then
-                        GroupIds(RowIndex) = Row
+                    If Row < GroupIds(SegmentIndex) Then
+                        GroupIds(SegmentIndex) = Row
                     End If
                 End If
             Next
@@ -485,7 +485,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
             Exit Sub
         End If
         ReDim Preserve _subgroups(_chartParams.obscount)
-        For RowIndex = 1 To Length
+        For SegmentIndex = 1 To SegmentCount
             ' The constants come from the largest subgroup size over all rows, not per segment.
             ' Individuals data uses n = 2, because each moving range spans two points.
             If _chartParams.MaxCount > 1 Then
@@ -501,14 +501,14 @@ Partial Friend NotInheritable Class ControlChartCalculator
             End If
             ' More than one degree of freedom is required; otherwise the pooled estimates are set
             ' to zero.
-            If Ordinate(RowIndex) > 1.0R Then
-                Samples(RowIndex) = Abscissa(RowIndex) / Ordinate(RowIndex)
+            If Ordinate(SegmentIndex) > 1.0R Then
+                Samples(SegmentIndex) = Abscissa(SegmentIndex) / Ordinate(SegmentIndex)
                 If Level = 1 Then
-                    Surface(RowIndex, 1) = Sqrt(Weights(RowIndex) / Errors(RowIndex))
+                    Surface(SegmentIndex, 1) = Sqrt(Weights(SegmentIndex) / Errors(SegmentIndex))
                 End If
             Else
-                Samples(RowIndex) = 0.0R
-                Surface(RowIndex, 1) = 0.0R
+                Samples(SegmentIndex) = 0.0R
+                Surface(SegmentIndex, 1) = 0.0R
             End If
             ' With a largest subgroup of one value, each point's Range becomes the moving range
             ' |previous - current|, and the range chart is switched off. Values 10, 13, 11 give
@@ -528,19 +528,19 @@ Partial Friend NotInheritable Class ControlChartCalculator
                 Else
                     Rotation = -1.7E+308
                 End If
-                For RenderHeight = 1 To _chartParams.obscount
-                    If RenderHeight Mod 1000 = 0 Then
+                For SubgroupIndex = 1 To _chartParams.obscount
+                    If SubgroupIndex Mod 1000 = 0 Then
                         AppHelpers.Tick()
-                        RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(268331) & RenderHeight)
+                        RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(268331) & SubgroupIndex)
                     End If
-                    Acceleration = _subgroups(RenderHeight).xbar
+                    Acceleration = _subgroups(SubgroupIndex).xbar
                     If Rotation <> -1.7E+308 And Acceleration <> -1.7E+308 Then
                         Rank += 1
-                        _subgroups(RenderHeight).Range = Abs(Rotation - Acceleration)
-                        MathHelper.UpdateRange(_subgroups(RenderHeight).Range, Bias, MaxUpper)
-                        Factor += _subgroups(RenderHeight).Range
+                        _subgroups(SubgroupIndex).Range = Abs(Rotation - Acceleration)
+                        MathHelper.UpdateRange(_subgroups(SubgroupIndex).Range, Bias, MaxUpper)
+                        Factor += _subgroups(SubgroupIndex).Range
                     Else
-                        _subgroups(RenderHeight).Range = -1.7E+308
+                        _subgroups(SubgroupIndex).Range = -1.7E+308
                     End If
                     ' A missing point keeps the previous value, so the next moving range spans the
                     ' gap instead of restarting.
@@ -555,42 +555,42 @@ Partial Friend NotInheritable Class ControlChartCalculator
                     Ratio = 0.0R
                 End If
             End If
-            If Ids(RowIndex) > 0 Then
+            If Ids(SegmentIndex) > 0 Then
                 ' The grand mean is copied to columns 1-3 so every chart variant shares one
                 ' centre.
-                Transform(RowIndex, 1) = MeanTable(RowIndex, 1) / Ids(RowIndex)
-                Transform(RowIndex, 2) = Transform(RowIndex, 1)
-                Transform(RowIndex, 3) = Transform(RowIndex, 1)
+                Transform(SegmentIndex, 1) = MeanTable(SegmentIndex, 1) / Ids(SegmentIndex)
+                Transform(SegmentIndex, 2) = Transform(SegmentIndex, 1)
+                Transform(SegmentIndex, 3) = Transform(SegmentIndex, 1)
             End If
-            If _chartParams.Count(RowIndex) > 0 Then
+            If _chartParams.Count(SegmentIndex) > 0 Then
                 If _chartParams.MaxCount > 1 Then
                     ' The average range fills columns 1-3 here, and the average s goes to Jacobian
                     ' columns 2-3.
-                    Covariance(RowIndex, 2) = Coefficients(RowIndex) / _chartParams.Count(RowIndex)
-                    Covariance(RowIndex, 3) = Covariance(RowIndex, 2)
-                    Covariance(RowIndex, 1) = Covariance(RowIndex, 2)
-                    Jacobian(RowIndex, 3) = Vector(RowIndex) / _chartParams.Count(RowIndex)
-                    Jacobian(RowIndex, 2) = Jacobian(RowIndex, 3)
-                    Jacobian(RowIndex, 1) = Surface(RowIndex, 1)
+                    Covariance(SegmentIndex, 2) = Coefficients(SegmentIndex) / _chartParams.Count(SegmentIndex)
+                    Covariance(SegmentIndex, 3) = Covariance(SegmentIndex, 2)
+                    Covariance(SegmentIndex, 1) = Covariance(SegmentIndex, 2)
+                    Jacobian(SegmentIndex, 3) = Vector(SegmentIndex) / _chartParams.Count(SegmentIndex)
+                    Jacobian(SegmentIndex, 2) = Jacobian(SegmentIndex, 3)
+                    Jacobian(SegmentIndex, 1) = Surface(SegmentIndex, 1)
                 Else
-                    Covariance(RowIndex, 2) = Ratio
-                    Covariance(RowIndex, 3) = Ratio
-                    Covariance(RowIndex, 1) = Ratio
-                    Jacobian(RowIndex, 3) = 0.0R
-                    Jacobian(RowIndex, 2) = 0.0R
+                    Covariance(SegmentIndex, 2) = Ratio
+                    Covariance(SegmentIndex, 3) = Ratio
+                    Covariance(SegmentIndex, 1) = Ratio
+                    Jacobian(SegmentIndex, 3) = 0.0R
+                    Jacobian(SegmentIndex, 2) = 0.0R
                     ' This is the sample variance from running sums, (sum of x² - n·mean²) / (n -
                     ' 1), clipped at zero against rounding, then square-rooted and divided by
                     ' GetC4(n). Values 2, 4, 6 give (56 - 48) / 2 = 4 and a standard deviation of
                     ' 2 before the correction.
-                    If Xs(RowIndex) > 0.0R Then
-                        Zs(RowIndex) = Zs(RowIndex) / Xs(RowIndex)
-                        Jacobian(RowIndex, 1) = (Ys(RowIndex) - Zs(RowIndex) * Zs(RowIndex) * Xs(RowIndex)) / (Xs(RowIndex) - 1.0R)
-                        If Jacobian(RowIndex, 1) < 0.0R Then
-                            Jacobian(RowIndex, 1) = 0.0R
+                    If Xs(SegmentIndex) > 0.0R Then
+                        Zs(SegmentIndex) = Zs(SegmentIndex) / Xs(SegmentIndex)
+                        Jacobian(SegmentIndex, 1) = (Ys(SegmentIndex) - Zs(SegmentIndex) * Zs(SegmentIndex) * Xs(SegmentIndex)) / (Xs(SegmentIndex) - 1.0R)
+                        If Jacobian(SegmentIndex, 1) < 0.0R Then
+                            Jacobian(SegmentIndex, 1) = 0.0R
                         End If
-                        Jacobian(RowIndex, 1) = Sqrt(Jacobian(RowIndex, 1))
-                        MinY = MathHelper2.GetC4(Xs(RowIndex))
-                        Surface(RowIndex, 1) = Jacobian(RowIndex, 1) / MinY
+                        Jacobian(SegmentIndex, 1) = Sqrt(Jacobian(SegmentIndex, 1))
+                        MinY = MathHelper2.GetC4(Xs(SegmentIndex))
+                        Surface(SegmentIndex, 1) = Jacobian(SegmentIndex, 1) / MinY
                     End If
                 End If
             End If
@@ -611,76 +611,76 @@ Partial Friend NotInheritable Class ControlChartCalculator
             InitialCenter = CombinedError
             If Level = 1 Then
                 If DecimalPlaces = 0 Then
-                    Surface(RowIndex, 0) = 0.0R
+                    Surface(SegmentIndex, 0) = 0.0R
                 Else
                     If _chartParams.StageType = 0 Then
-                        Surface(RowIndex, 0) = _chartParams.FixedSigma
+                        Surface(SegmentIndex, 0) = _chartParams.FixedSigma
                     Else
-                        If RowIndex <= Columns Then
-                            Surface(RowIndex, 0) = Upper(RowIndex)
+                        If SegmentIndex <= Columns Then
+                            Surface(SegmentIndex, 0) = Upper(SegmentIndex)
                         Else
-                            Surface(RowIndex, 0) = Upper(Rows)
+                            Surface(SegmentIndex, 0) = Upper(Rows)
                         End If
                     End If
                 End If
             End If
             ' The fixed sigma is turned into the expected average range (sigma × GetD2) and
             ' expected average s (sigma × GetC4), so it can be compared with the observed columns.
-            Covariance(RowIndex, 0) = Surface(RowIndex, 0) * InitialCenter
+            Covariance(SegmentIndex, 0) = Surface(SegmentIndex, 0) * InitialCenter
             If Layer = 1 Then
-                Jacobian(RowIndex, 0) = Surface(RowIndex, 0)
+                Jacobian(SegmentIndex, 0) = Surface(SegmentIndex, 0)
             Else
-                Jacobian(RowIndex, 0) = Surface(RowIndex, 0) * PreviousCenter
+                Jacobian(SegmentIndex, 0) = Surface(SegmentIndex, 0) * PreviousCenter
             End If
             If Level = 1 Then
                 If _chartParams.FixedMeanInt = 0 Then
-                    Transform(RowIndex, 0) = 0.0R
+                    Transform(SegmentIndex, 0) = 0.0R
                 Else
                     If _chartParams.StageType = 0 Then
-                        Transform(RowIndex, 0) = _chartParams.fixedxbar
+                        Transform(SegmentIndex, 0) = _chartParams.fixedxbar
                     Else
-                        If RowIndex <= Rows Then
-                            Transform(RowIndex, 0) = Lower(RowIndex)
+                        If SegmentIndex <= Rows Then
+                            Transform(SegmentIndex, 0) = Lower(SegmentIndex)
                         Else
-                            Transform(RowIndex, 0) = Lower(Rows)
+                            Transform(SegmentIndex, 0) = Lower(Rows)
                         End If
                     End If
                 End If
             End If
             AppHelpers.Tick()
-            Plane(RowIndex, 0) = Surface(RowIndex, 0)
-            CoefficientTable(RowIndex, 0) = Covariance(RowIndex, 0)
-            SecondaryCoefficients(RowIndex, 0) = Jacobian(RowIndex, 0)
-            MeanTable(RowIndex, 0) = Transform(RowIndex, 0)
+            SegmentSigmas(SegmentIndex, 0) = Surface(SegmentIndex, 0)
+            CoefficientTable(SegmentIndex, 0) = Covariance(SegmentIndex, 0)
+            SecondaryCoefficients(SegmentIndex, 0) = Jacobian(SegmentIndex, 0)
+            MeanTable(SegmentIndex, 0) = Transform(SegmentIndex, 0)
             ' These lines convert the average range and the average s into sigma estimates by
             ' dividing by GetD2 and GetC4. For n = 5, an average range of 4.652 / 2.326 gives
             ' sigma 2.
-            Surface(RowIndex, 2) = Covariance(RowIndex, 2) / InitialCenter
-            Surface(RowIndex, 3) = Jacobian(RowIndex, 3) / PreviousCenter
-            Surface(RowIndex, 1) = Jacobian(RowIndex, 1)
+            Surface(SegmentIndex, 2) = Covariance(SegmentIndex, 2) / InitialCenter
+            Surface(SegmentIndex, 3) = Jacobian(SegmentIndex, 3) / PreviousCenter
+            Surface(SegmentIndex, 1) = Jacobian(SegmentIndex, 1)
             For PageNumber = 1 To 3
-                Plane(RowIndex, PageNumber) = Surface(RowIndex, PageNumber)
-                SecondaryCoefficients(RowIndex, PageNumber) = Jacobian(RowIndex, PageNumber)
-                MeanTable(RowIndex, PageNumber) = Transform(RowIndex, PageNumber)
-                CoefficientTable(RowIndex, PageNumber) = Covariance(RowIndex, PageNumber)
+                SegmentSigmas(SegmentIndex, PageNumber) = Surface(SegmentIndex, PageNumber)
+                SecondaryCoefficients(SegmentIndex, PageNumber) = Jacobian(SegmentIndex, PageNumber)
+                MeanTable(SegmentIndex, PageNumber) = Transform(SegmentIndex, PageNumber)
+                CoefficientTable(SegmentIndex, PageNumber) = Covariance(SegmentIndex, PageNumber)
             Next
         Next
         ' From here on, column 0 holds the working sigma and centre for each segment: the chosen
         ' estimate, and the grand mean unless a fixed mean is set.
         If Level = 1 Then
-            For RowIndex = 1 To Length
-                Surface(RowIndex, 0) = Plane(RowIndex, ColumnIndex)
+            For SegmentIndex = 1 To SegmentCount
+                Surface(SegmentIndex, 0) = SegmentSigmas(SegmentIndex, ColumnIndex)
                 If _chartParams.FixedMeanInt = 0 Then
-                    Transform(RowIndex, 0) = MeanTable(RowIndex, 1)
+                    Transform(SegmentIndex, 0) = MeanTable(SegmentIndex, 1)
                 Else
-                    Transform(RowIndex, 0) = MeanTable(RowIndex, 0)
+                    Transform(SegmentIndex, 0) = MeanTable(SegmentIndex, 0)
                 End If
             Next
         End If
         ' For each change of segment between consecutive observations, the number of the
         ' observation before the change is appended to Comment. Segment values 1, 1, 2 append 2.
         If Level = 2 Then
-            If Length > 1 Then
+            If SegmentCount > 1 Then
                 Dim currentSegment As Integer = 1
                 For obsIndex As Integer = 1 To _chartParams.obscount
                     If _subgroups(obsIndex).Segment <> currentSegment Then

@@ -57,18 +57,18 @@ Partial Friend NotInheritable Class ControlChartCalculator
         End If
 
         ' Subgroups are indexed from 1, so rFirst, RLast and Aliases are read from index 1 up to
-        ' Length.
-        For RowIndex = 1 To Length
+        ' SegmentCount.
+        For SegmentIndex = 1 To SegmentCount
             If Level = 1 Then
 
                 If _chartParams.InputType = 1 Then
                     If _chartParams.CalcRows.RowKeepMethod = 0 Then
-                        Label = StringTable2.GetText(874177) & _chartParams.CalcRows.rFirst(RowIndex) & StringTable2.GetText(819697) & _chartParams.CalcRows.RLast(RowIndex)
+                        Label = StringTable2.GetText(874177) & _chartParams.CalcRows.rFirst(SegmentIndex) & StringTable2.GetText(819697) & _chartParams.CalcRows.RLast(SegmentIndex)
                     Else
-                        Label = StringTable2.GetText(874177) & _chartParams.CalcRows.rFirst(RowIndex) & StringTable2.GetText(819697) & _chartParams.CalcRows.RLast(RowIndex) & FormatString
+                        Label = StringTable2.GetText(874177) & _chartParams.CalcRows.rFirst(SegmentIndex) & StringTable2.GetText(819697) & _chartParams.CalcRows.RLast(SegmentIndex) & FormatString
                     End If
                 ElseIf _chartParams.StageType = 1 Then
-                    Label = FormatString & StringTable2.GetText(820110) & RowIndex
+                    Label = FormatString & StringTable2.GetText(820110) & SegmentIndex
                 Else
                     Label = FormatString
                 End If
@@ -86,12 +86,12 @@ Partial Friend NotInheritable Class ControlChartCalculator
                 ' Level is either 1 or 2 here, so Label is built only once per subgroup.
                 If _chartParams.InputType = 1 Then
                     If _chartParams.CalcRows.RowKeepMethod = 0 Then
-                        Label = StringTable2.GetText(874177) & _chartParams.CalcRows.rFirst(RowIndex) & StringTable2.GetText(819697) & _chartParams.CalcRows.RLast(RowIndex)
+                        Label = StringTable2.GetText(874177) & _chartParams.CalcRows.rFirst(SegmentIndex) & StringTable2.GetText(819697) & _chartParams.CalcRows.RLast(SegmentIndex)
                     Else
-                        Label = StringTable2.GetText(874177) & _chartParams.CalcRows.rFirst(RowIndex) & StringTable2.GetText(819697) & _chartParams.CalcRows.RLast(RowIndex) & FormatString
+                        Label = StringTable2.GetText(874177) & _chartParams.CalcRows.rFirst(SegmentIndex) & StringTable2.GetText(819697) & _chartParams.CalcRows.RLast(SegmentIndex) & FormatString
                     End If
                 ElseIf _chartParams.StageType = 1 Then
-                    Label = FormatString & StringTable2.GetText(820110) & RowIndex
+                    Label = FormatString & StringTable2.GetText(820110) & SegmentIndex
                 Else
                     Label = FormatString
                 End If
@@ -106,8 +106,8 @@ Partial Friend NotInheritable Class ControlChartCalculator
 
                     ' Only the first Counts(2) subgroups get a titled section, so Aliases must
                     ' hold at least that many entries, indexed from 1.
-                    If Counts(2) >= RowIndex Then
-                        Labels(1) = Aliases(RowIndex)
+                    If Counts(2) >= SegmentIndex Then
+                        Labels(1) = Aliases(SegmentIndex)
                         EstimatorKind.FirstSectionTitle = 1
                         Call ReportPrinter.WriteSections(1, _labels(131) + Label, 131, 132, 7, Labels, Generation, _labels, _rulers, _sectionLists, EstimatorKind)
                     End If
@@ -117,7 +117,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
                     Call PlotBoxChart()
                 End If
             End If
-        Next RowIndex
+        Next SegmentIndex
 
         ' This runs after the loop so every section written above is already in _sectionLists.
         Call ReportPrinter.BuildSectionNames(Mark, Generation, _sectionLists, _labels)

@@ -46,92 +46,92 @@ Partial Friend NotInheritable Class ControlChartCalculator
         ' Nothing is done when neither the primary nor the secondary limits are requested.
         If (_chartParams.PrimaryFlag + _chartParams.SecondaryFlag) = 0 Then Exit Sub
         ' Each min/max pair starts at opposite ends near the Double range, so any real limit falls
-        ' inside it. Temperature and Pressure track the X-bar limits; Angle and Norm track the
+        ' inside it. XLimitsMin and XLimitsMax track the X-bar limits; RLimitsMin and RLimitsMax track the
         ' range or deviation limits.
-        Pressure = -1.7E+308
-        Temperature = -Pressure
-        Norm = -1.7E+308
-        Angle = -Norm
-        For RenderHeight = 1 To _chartParams.obscount
-            If RenderHeight Mod 1000 = 0 Then AppHelpers.Tick() : RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(268331) & RenderHeight)
-            RowIndex = Math.Abs(_subgroups(RenderHeight).Segment)
+        XLimitsMax = -1.7E+308
+        XLimitsMin = -XLimitsMax
+        RLimitsMax = -1.7E+308
+        RLimitsMin = -RLimitsMax
+        For SubgroupIndex = 1 To _chartParams.obscount
+            If SubgroupIndex Mod 1000 = 0 Then AppHelpers.Tick() : RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(268331) & SubgroupIndex)
+            SegmentIndex = Math.Abs(_subgroups(SubgroupIndex).Segment)
             ' Subgroups with no observations or with segment 0 are skipped, which also keeps
             ' Sqrt(Count) from being zero in the divisor below. The segment sign is ignored
             ' through Math.Abs.
-            If _subgroups(RenderHeight).Count > 0 And RowIndex > 0 Then  ' Allow for zero starting values
+            If _subgroups(SubgroupIndex).Count > 0 And SegmentIndex > 0 Then  ' Allow for zero starting values
                 ' This is the standard error of the mean. For example, a sigma of 2 with 4
                 ' observations gives 2 / 2 = 1.
-                Spacing = Plane(RowIndex, ColumnIndex) / Math.Sqrt(_subgroups(RenderHeight).Count)
+                Spacing = SegmentSigmas(SegmentIndex, ColumnIndex) / Math.Sqrt(_subgroups(SubgroupIndex).Count)
                 ' FixedMeanInt picks the column of MeanTable: 0 uses column 1 and any other value
                 ' uses column 0.
                 If _chartParams.FixedMeanInt = 0 Then
-                    _chartParams.Mean(RowIndex) = MeanTable(RowIndex, 1)
+                    _chartParams.Mean(SegmentIndex) = MeanTable(SegmentIndex, 1)
                 Else
-                    _chartParams.Mean(RowIndex) = MeanTable(RowIndex, 0)
+                    _chartParams.Mean(SegmentIndex) = MeanTable(SegmentIndex, 0)
                 End If
                 If _chartParams.PrimaryFlag = 1 Then
                     Dampening = _chartParams.PrimaryMult * Spacing
-                    _subgroups(RenderHeight).XPriLimits.Upper = _chartParams.Mean(RowIndex) + Dampening
-                    _subgroups(RenderHeight).XPriLimits.Lower = _chartParams.Mean(RowIndex) - Dampening
-                    MathHelper.CompareWithUSLLSL(_subgroups(RenderHeight).XPriLimits.Upper, Temperature, Pressure)
-                    MathHelper.CompareWithUSLLSL(_subgroups(RenderHeight).XPriLimits.Lower, Temperature, Pressure)
+                    _subgroups(SubgroupIndex).XPriLimits.Upper = _chartParams.Mean(SegmentIndex) + Dampening
+                    _subgroups(SubgroupIndex).XPriLimits.Lower = _chartParams.Mean(SegmentIndex) - Dampening
+                    MathHelper.CompareWithUSLLSL(_subgroups(SubgroupIndex).XPriLimits.Upper, XLimitsMin, XLimitsMax)
+                    MathHelper.CompareWithUSLLSL(_subgroups(SubgroupIndex).XPriLimits.Lower, XLimitsMin, XLimitsMax)
                 End If
                 If _chartParams.SecondaryFlag = 1 Then
                     Dampening = _chartParams.SecondaryMult * Spacing
-                    _subgroups(RenderHeight).XSecLimits.Upper = _chartParams.Mean(RowIndex) + Dampening
-                    _subgroups(RenderHeight).XSecLimits.Lower = _chartParams.Mean(RowIndex) - Dampening
-                    MathHelper.CompareWithUSLLSL(_subgroups(RenderHeight).XSecLimits.Upper, Temperature, Pressure)
-                    MathHelper.CompareWithUSLLSL(_subgroups(RenderHeight).XSecLimits.Lower, Temperature, Pressure)
+                    _subgroups(SubgroupIndex).XSecLimits.Upper = _chartParams.Mean(SegmentIndex) + Dampening
+                    _subgroups(SubgroupIndex).XSecLimits.Lower = _chartParams.Mean(SegmentIndex) - Dampening
+                    MathHelper.CompareWithUSLLSL(_subgroups(SubgroupIndex).XSecLimits.Upper, XLimitsMin, XLimitsMax)
+                    MathHelper.CompareWithUSLLSL(_subgroups(SubgroupIndex).XSecLimits.Lower, XLimitsMin, XLimitsMax)
                 End If
                 If _chartParams.RangeChart = 0 Then ' Compute range limits
-                    ' Mean(RowIndex) now switches from the X-bar centre line to the range or
+                    ' Mean(SegmentIndex) now switches from the X-bar centre line to the range or
                     ' deviation centre line, so the X-bar limits above must be set before this
                     ' line.
-                    _chartParams.Mean(RowIndex) = CoefficientTable(RowIndex, ColumnIndex)
+                    _chartParams.Mean(SegmentIndex) = CoefficientTable(SegmentIndex, ColumnIndex)
                     ' A full-size subgroup reuses the precomputed constant, and only short
                     ' subgroups compute the factor from their own count.
-                    If _subgroups(RenderHeight).Count = _chartParams.MaxCount Then
+                    If _subgroups(SubgroupIndex).Count = _chartParams.MaxCount Then
                         ChiSquare = _chartParams.ThirdMeanConstant
                     Else
-                        ChiSquare = MathHelper2.d3(_subgroups(RenderHeight).Count, Residuals)
+                        ChiSquare = MathHelper2.d3(_subgroups(SubgroupIndex).Count, Residuals)
                     End If
-                    Spacing = ChiSquare * Plane(RowIndex, ColumnIndex)
+                    Spacing = ChiSquare * SegmentSigmas(SegmentIndex, ColumnIndex)
                 Else
                     ' The same shortcut applies here: the stored constant is used for full-size
                     ' subgroups, and the factor is computed only for smaller counts.
-                    If _subgroups(RenderHeight).Count = _chartParams.MaxCount Then
+                    If _subgroups(SubgroupIndex).Count = _chartParams.MaxCount Then
                         SecondaryCombinedSpread = _chartParams.FirstMeanConstant
                     Else
-                        CombinedSpread = MathHelper2.f1mu(_subgroups(RenderHeight).Count)
-                        SecondaryCombinedSpread = MathHelper2.f1(_subgroups(RenderHeight).Count, CombinedSpread)
+                        CombinedSpread = MathHelper2.f1mu(_subgroups(SubgroupIndex).Count)
+                        SecondaryCombinedSpread = MathHelper2.f1(_subgroups(SubgroupIndex).Count, CombinedSpread)
                     End If
-                    _chartParams.Mean(RowIndex) = SecondaryCoefficients(RowIndex, ColumnIndex)
-                    Spacing = SecondaryCombinedSpread * Plane(RowIndex, ColumnIndex)
+                    _chartParams.Mean(SegmentIndex) = SecondaryCoefficients(SegmentIndex, ColumnIndex)
+                    Spacing = SecondaryCombinedSpread * SegmentSigmas(SegmentIndex, ColumnIndex)
                 End If
                 If _chartParams.PrimaryFlag = 1 Then
                     Dampening = _chartParams.PrimaryMult * Spacing
-                    _subgroups(RenderHeight).Rprilimits.Upper = _chartParams.Mean(RowIndex) + Dampening
+                    _subgroups(SubgroupIndex).Rprilimits.Upper = _chartParams.Mean(SegmentIndex) + Dampening
                     ' A range or standard deviation cannot be negative, so the lower limit is
                     ' clamped at zero. For example, centre 2, multiplier 3 and spacing 1 give 2 -
                     ' 3 = -1, which is stored as 0.
-                    If _chartParams.Mean(RowIndex) - Dampening < 0 Then
-                        _subgroups(RenderHeight).Rprilimits.Lower = 0
+                    If _chartParams.Mean(SegmentIndex) - Dampening < 0 Then
+                        _subgroups(SubgroupIndex).Rprilimits.Lower = 0
                     Else
-                        _subgroups(RenderHeight).Rprilimits.Lower = _chartParams.Mean(RowIndex) - Dampening
+                        _subgroups(SubgroupIndex).Rprilimits.Lower = _chartParams.Mean(SegmentIndex) - Dampening
                     End If
-                    MathHelper.CompareWithUSLLSL(_subgroups(RenderHeight).Rprilimits.Upper, Angle, Norm)
-                    MathHelper.CompareWithUSLLSL(_subgroups(RenderHeight).Rprilimits.Lower, Angle, Norm)
+                    MathHelper.CompareWithUSLLSL(_subgroups(SubgroupIndex).Rprilimits.Upper, RLimitsMin, RLimitsMax)
+                    MathHelper.CompareWithUSLLSL(_subgroups(SubgroupIndex).Rprilimits.Lower, RLimitsMin, RLimitsMax)
                 End If
                 If _chartParams.SecondaryFlag = 1 Then
                     Dampening = _chartParams.SecondaryMult * Spacing
-                    _subgroups(RenderHeight).RSecLimits.Upper = _chartParams.Mean(RowIndex) + Dampening
-                    If _chartParams.Mean(RowIndex) - Dampening < 0 Then
-                        _subgroups(RenderHeight).RSecLimits.Lower = 0
+                    _subgroups(SubgroupIndex).RSecLimits.Upper = _chartParams.Mean(SegmentIndex) + Dampening
+                    If _chartParams.Mean(SegmentIndex) - Dampening < 0 Then
+                        _subgroups(SubgroupIndex).RSecLimits.Lower = 0
                     Else
-                        _subgroups(RenderHeight).RSecLimits.Lower = _chartParams.Mean(RowIndex) - Dampening
+                        _subgroups(SubgroupIndex).RSecLimits.Lower = _chartParams.Mean(SegmentIndex) - Dampening
                     End If
-                    MathHelper.CompareWithUSLLSL(_subgroups(RenderHeight).RSecLimits.Upper, Angle, Norm)
-                    MathHelper.CompareWithUSLLSL(_subgroups(RenderHeight).RSecLimits.Lower, Angle, Norm)
+                    MathHelper.CompareWithUSLLSL(_subgroups(SubgroupIndex).RSecLimits.Upper, RLimitsMin, RLimitsMax)
+                    MathHelper.CompareWithUSLLSL(_subgroups(SubgroupIndex).RSecLimits.Lower, RLimitsMin, RLimitsMax)
                 End If
             End If
         Next
@@ -146,30 +146,30 @@ Partial Friend NotInheritable Class ControlChartCalculator
         ' Serial is how many run rules are scanned: only the first when runs are off, and all
         ' seven when they are on.
         If _chartParams.UseRuns = 0 Then Serial = 1 Else Serial = 7
-        For RowIndex = 1 To Length
+        For SegmentIndex = 1 To SegmentCount
             ' The moving-average state is reset for each segment, so averages never carry over
             ' from one segment into the next.
             _chartParams.EwmaFirstFlag = 0 ' Flag for first 
             _chartParams.Newma = 0
             _chartParams.NewmaR = 0
             _chartParams.Nma = 0
-            For RenderHeight = 1 To _chartParams.obscount
-                If RenderHeight Mod 1000 = 0 Then AppHelpers.Tick() : RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(268331) & RenderHeight)
-                If RowIndex = Math.Abs(_subgroups(RenderHeight).Segment) Then
-                    Call ControlChartHelpers.EvaluateRunRules(RowIndex, RenderHeight, ColumnIndex, _chartParams, MeanTable, Plane, CoefficientTable, SecondaryCoefficients, _subgroups, Sorted, _panelForm)
+            For SubgroupIndex = 1 To _chartParams.obscount
+                If SubgroupIndex Mod 1000 = 0 Then AppHelpers.Tick() : RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(268331) & SubgroupIndex)
+                If SegmentIndex = Math.Abs(_subgroups(SubgroupIndex).Segment) Then
+                    Call ControlChartHelpers.EvaluateRunRules(SegmentIndex, SubgroupIndex, ColumnIndex, _chartParams, MeanTable, SegmentSigmas, CoefficientTable, SecondaryCoefficients, _subgroups, Sorted, _panelForm)
                     ' The lowest-numbered rule with a nonzero result is recorded, and the rest are
                     ' not checked.
                     For PageNumber = 1 To Serial
                         If Sorted(PageNumber) <> 0 Then
                             If _chartParams.ChartType = 1 Then
-                                _subgroups(RenderHeight).Xruns = PageNumber
+                                _subgroups(SubgroupIndex).Xruns = PageNumber
                                 Exit For
                             End If
-                            _subgroups(RenderHeight).Rruns = PageNumber
+                            _subgroups(SubgroupIndex).Rruns = PageNumber
                             Exit For
                         End If
                     Next
-                    If _subgroups(RenderHeight).Rruns <> 0 Then _chartParams.NumExceptions += 1
+                    If _subgroups(SubgroupIndex).Rruns <> 0 Then _chartParams.NumExceptions += 1
                 End If
             Next
             AppHelpers.Tick()

@@ -39,28 +39,28 @@ Partial Friend NotInheritable Class ControlChartCalculator
             ch = 64
             j = 65
             ' section for xbar points for each segment
-            For Me.RenderHeight = 1 To _chartParams.obscount
-                For o = 1 To _subgroups(Me.RenderHeight).NumRawData
+            For Me.SubgroupIndex = 1 To _chartParams.obscount
+                For o = 1 To _subgroups(Me.SubgroupIndex).NumRawData
                     ' Every raw value of a subgroup is plotted at that subgroup's x position.
-                    AxisLayoutModule.AddPoint(Me.RenderHeight, _subgroups(Me.RenderHeight).RawData(o), p(0).Groups(1))
+                    AxisLayoutModule.AddPoint(Me.SubgroupIndex, _subgroups(Me.SubgroupIndex).RawData(o), p(0).Groups(1))
                 Next
                 'plot points for master line
                 If _chartParams.PrimaryFlag = 0 Then
                     ' -1.7E+308 marks an absent value. With PrimaryFlag 0 every point is flagged
                     ' True. Otherwise a point is flagged only when xbar lies outside its primary
                     ' limits.
-                    AxisLayoutModule.AddLimitLine(Me.RenderHeight, _subgroups(Me.RenderHeight).xbar, -1.7E+308, -1.7E+308, True, p(1).Groups(1), _subgroups(Me.RenderHeight).Xruns, Names(Me.RenderHeight), Descriptions(Me.RenderHeight))
+                    AxisLayoutModule.AddLimitLine(Me.SubgroupIndex, _subgroups(Me.SubgroupIndex).xbar, -1.7E+308, -1.7E+308, True, p(1).Groups(1), _subgroups(Me.SubgroupIndex).Xruns, Names(Me.SubgroupIndex), Descriptions(Me.SubgroupIndex))
                 Else
-                    AxisLayoutModule.AddLimitLine(Me.RenderHeight, _subgroups(Me.RenderHeight).xbar, -1.7E+308, -1.7E+308, _subgroups(Me.RenderHeight).xbar > _subgroups(Me.RenderHeight).XPriLimits.Upper Or _subgroups(Me.RenderHeight).xbar < _subgroups(Me.RenderHeight).XPriLimits.Lower, p(1).Groups(1), _subgroups(Me.RenderHeight).Xruns, Names(Me.RenderHeight), Descriptions(Me.RenderHeight))
+                    AxisLayoutModule.AddLimitLine(Me.SubgroupIndex, _subgroups(Me.SubgroupIndex).xbar, -1.7E+308, -1.7E+308, _subgroups(Me.SubgroupIndex).xbar > _subgroups(Me.SubgroupIndex).XPriLimits.Upper Or _subgroups(Me.SubgroupIndex).xbar < _subgroups(Me.SubgroupIndex).XPriLimits.Lower, p(1).Groups(1), _subgroups(Me.SubgroupIndex).Xruns, Names(Me.SubgroupIndex), Descriptions(Me.SubgroupIndex))
                 End If
                 ' PrimaryFlag is tested as a Boolean under Option Strict Off, so any nonzero value
                 ' draws the limits.
                 If _chartParams.PrimaryFlag Then
-                    AxisLayoutModule.AddPoint(Me.RenderHeight, _subgroups(Me.RenderHeight).XPriLimits.Lower, _subgroups(Me.RenderHeight).XPriLimits.Upper, p(4).Groups(1))
+                    AxisLayoutModule.AddPoint(Me.SubgroupIndex, _subgroups(Me.SubgroupIndex).XPriLimits.Lower, _subgroups(Me.SubgroupIndex).XPriLimits.Upper, p(4).Groups(1))
                 End If
                 If _chartParams.SecondaryFlag Then
                     'lower and upper values
-                    AxisLayoutModule.AddPoint(Me.RenderHeight, _subgroups(Me.RenderHeight).XSecLimits.Lower, _subgroups(Me.RenderHeight).XSecLimits.Upper, p(5).Groups(1))
+                    AxisLayoutModule.AddPoint(Me.SubgroupIndex, _subgroups(Me.SubgroupIndex).XSecLimits.Lower, _subgroups(Me.SubgroupIndex).XSecLimits.Upper, p(5).Groups(1))
                 End If
                 '       plot secondary and primary lines
                 q = AxisLayoutModule.LineLabelKind.First
@@ -72,17 +72,17 @@ Partial Friend NotInheritable Class ControlChartCalculator
                     If _chartParams.PrimaryMult > 0 Then
                         ' Abs makes a negative segment number read the same center as its positive
                         ' one.
-                        d = (_subgroups(Me.RenderHeight).XPriLimits.Upper - _chartParams.XCenter(System.Math.Abs(_subgroups(Me.RenderHeight).Segment))) / _chartParams.PrimaryMult
+                        d = (_subgroups(Me.SubgroupIndex).XPriLimits.Upper - _chartParams.XCenter(System.Math.Abs(_subgroups(Me.SubgroupIndex).Segment))) / _chartParams.PrimaryMult
                     Else
                         d = 0
                     End If
-                    r = _chartParams.XCenter(System.Math.Abs(_subgroups(Me.RenderHeight).Segment)) + d * k
-                    m = _chartParams.XCenter(System.Math.Abs(_subgroups(Me.RenderHeight).Segment)) + d * - k
-                    AxisLayoutModule.AddPoint(Me.RenderHeight, m, r, p(q).Groups(1))
+                    r = _chartParams.XCenter(System.Math.Abs(_subgroups(Me.SubgroupIndex).Segment)) + d * k
+                    m = _chartParams.XCenter(System.Math.Abs(_subgroups(Me.SubgroupIndex).Segment)) + d * - k
+                    AxisLayoutModule.AddPoint(Me.SubgroupIndex, m, r, p(q).Groups(1))
                     q = q + 1
                 Next
                 'center line
-                AxisLayoutModule.AddPoint(Me.RenderHeight, _chartParams.XCenter(System.Math.Abs(_subgroups(Me.RenderHeight).Segment)), p(2).Groups(1))
+                AxisLayoutModule.AddPoint(Me.SubgroupIndex, _chartParams.XCenter(System.Math.Abs(_subgroups(Me.SubgroupIndex).Segment)), p(2).Groups(1))
             Next
             'end of section for xbar points for plotting
 
@@ -239,30 +239,30 @@ Partial Friend NotInheritable Class ControlChartCalculator
                     End If
                 End If
             End If
-            For Me.RenderHeight = q To _chartParams.obscount
+            For Me.SubgroupIndex = q To _chartParams.obscount
                 ' RangeChart True plots StandardDeviation, and False plots Range. The same
                 ' out-of-limits test is run against Rprilimits in both cases.
                 If _chartParams.RangeChart Then
                     'plot points for master line
                     If _chartParams.PrimaryFlag = 0 Then
-                        AxisLayoutModule.AddLimitLine(Me.RenderHeight, _subgroups(Me.RenderHeight).StandardDeviation, -1.7E+308, -1.7E+308, True, s(1).Groups(1), _subgroups(Me.RenderHeight).Rruns, Names(Me.RenderHeight), Descriptions(Me.RenderHeight))
+                        AxisLayoutModule.AddLimitLine(Me.SubgroupIndex, _subgroups(Me.SubgroupIndex).StandardDeviation, -1.7E+308, -1.7E+308, True, s(1).Groups(1), _subgroups(Me.SubgroupIndex).Rruns, Names(Me.SubgroupIndex), Descriptions(Me.SubgroupIndex))
                     Else
-                        AxisLayoutModule.AddLimitLine(Me.RenderHeight, _subgroups(Me.RenderHeight).StandardDeviation, -1.7E+308, -1.7E+308, _subgroups(Me.RenderHeight).StandardDeviation > _subgroups(Me.RenderHeight).Rprilimits.Upper Or _subgroups(Me.RenderHeight).StandardDeviation < _subgroups(Me.RenderHeight).Rprilimits.Lower, s(1).Groups(1), _subgroups(Me.RenderHeight).Rruns, Names(Me.RenderHeight), Descriptions(Me.RenderHeight))
+                        AxisLayoutModule.AddLimitLine(Me.SubgroupIndex, _subgroups(Me.SubgroupIndex).StandardDeviation, -1.7E+308, -1.7E+308, _subgroups(Me.SubgroupIndex).StandardDeviation > _subgroups(Me.SubgroupIndex).Rprilimits.Upper Or _subgroups(Me.SubgroupIndex).StandardDeviation < _subgroups(Me.SubgroupIndex).Rprilimits.Lower, s(1).Groups(1), _subgroups(Me.SubgroupIndex).Rruns, Names(Me.SubgroupIndex), Descriptions(Me.SubgroupIndex))
                     End If
                 Else
                     'plot points for master line for range chart
                     If _chartParams.PrimaryFlag = 0 Then
-                        AxisLayoutModule.AddLimitLine(Me.RenderHeight, _subgroups(Me.RenderHeight).Range, -1.7E+308, -1.7E+308, True, s(1).Groups(1), _subgroups(Me.RenderHeight).Rruns, Names(Me.RenderHeight), Descriptions(Me.RenderHeight))
+                        AxisLayoutModule.AddLimitLine(Me.SubgroupIndex, _subgroups(Me.SubgroupIndex).Range, -1.7E+308, -1.7E+308, True, s(1).Groups(1), _subgroups(Me.SubgroupIndex).Rruns, Names(Me.SubgroupIndex), Descriptions(Me.SubgroupIndex))
                     Else
-                        AxisLayoutModule.AddLimitLine(Me.RenderHeight, _subgroups(Me.RenderHeight).Range, -1.7E+308, -1.7E+308, _subgroups(Me.RenderHeight).Range > _subgroups(Me.RenderHeight).Rprilimits.Upper Or _subgroups(Me.RenderHeight).Range < _subgroups(Me.RenderHeight).Rprilimits.Lower, s(1).Groups(1), _subgroups(Me.RenderHeight).Rruns, Names(Me.RenderHeight), Descriptions(Me.RenderHeight))
+                        AxisLayoutModule.AddLimitLine(Me.SubgroupIndex, _subgroups(Me.SubgroupIndex).Range, -1.7E+308, -1.7E+308, _subgroups(Me.SubgroupIndex).Range > _subgroups(Me.SubgroupIndex).Rprilimits.Upper Or _subgroups(Me.SubgroupIndex).Range < _subgroups(Me.SubgroupIndex).Rprilimits.Lower, s(1).Groups(1), _subgroups(Me.SubgroupIndex).Rruns, Names(Me.SubgroupIndex), Descriptions(Me.SubgroupIndex))
                     End If
                 End If
                 If _chartParams.PrimaryFlag Then
-                    AxisLayoutModule.AddPoint(Me.RenderHeight, _subgroups(Me.RenderHeight).Rprilimits.Lower, _subgroups(Me.RenderHeight).Rprilimits.Upper, s(4).Groups(1))
+                    AxisLayoutModule.AddPoint(Me.SubgroupIndex, _subgroups(Me.SubgroupIndex).Rprilimits.Lower, _subgroups(Me.SubgroupIndex).Rprilimits.Upper, s(4).Groups(1))
                 End If
                 If _chartParams.SecondaryFlag Then
                     'lower and upper values
-                    AxisLayoutModule.AddPoint(Me.RenderHeight, _subgroups(Me.RenderHeight).RSecLimits.Lower, _subgroups(Me.RenderHeight).RSecLimits.Upper, s(5).Groups(1))
+                    AxisLayoutModule.AddPoint(Me.SubgroupIndex, _subgroups(Me.SubgroupIndex).RSecLimits.Lower, _subgroups(Me.SubgroupIndex).RSecLimits.Upper, s(5).Groups(1))
                 End If
                 'plot secondary and primary lines
                 u = AxisLayoutModule.LineLabelKind.First
@@ -270,18 +270,18 @@ Partial Friend NotInheritable Class ControlChartCalculator
                     If _chartParams.PrimaryMult > 0 Then
                         ' Segment indexes rcenter directly, so it must be a valid index into that
                         ' array.
-                        d = (_subgroups(Me.RenderHeight).Rprilimits.Upper - _chartParams.rcenter(_subgroups(Me.RenderHeight).Segment)) / _chartParams.PrimaryMult
+                        d = (_subgroups(Me.SubgroupIndex).Rprilimits.Upper - _chartParams.rcenter(_subgroups(Me.SubgroupIndex).Segment)) / _chartParams.PrimaryMult
                     Else
                         d = 0
                     End If
                     ' ScaleValue is applied to the zone lines only, not to the center line below.
-                    v = MathHelper.ScaleValue(_chartParams.rcenter(_subgroups(Me.RenderHeight).Segment) + d * k, 0)
-                    t = MathHelper.ScaleValue(_chartParams.rcenter(_subgroups(Me.RenderHeight).Segment) + d * - k, 0)
-                    AxisLayoutModule.AddPoint(Me.RenderHeight, t, v, s(u).Groups(1))
+                    v = MathHelper.ScaleValue(_chartParams.rcenter(_subgroups(Me.SubgroupIndex).Segment) + d * k, 0)
+                    t = MathHelper.ScaleValue(_chartParams.rcenter(_subgroups(Me.SubgroupIndex).Segment) + d * - k, 0)
+                    AxisLayoutModule.AddPoint(Me.SubgroupIndex, t, v, s(u).Groups(1))
                     u = u + 1
                 Next
                 'center line
-                AxisLayoutModule.AddPoint(Me.RenderHeight, _chartParams.rcenter(_subgroups(Me.RenderHeight).Segment), s(2).Groups(1))
+                AxisLayoutModule.AddPoint(Me.SubgroupIndex, _chartParams.rcenter(_subgroups(Me.SubgroupIndex).Segment), s(2).Groups(1))
             Next
             'end of section for range points for plotting
             'empiric-- rbarlimits section

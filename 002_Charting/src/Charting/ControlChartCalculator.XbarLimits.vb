@@ -2,21 +2,21 @@ Namespace Charting
     Partial Friend NotInheritable Class ControlChartCalculator
 #Region " computes limits for Retrospective Xbar or S chart "
         ''' <summary>
-        ''' Rows run from 1 to Length. RangeChart = 0 selects the mean chart, and any other value
+        ''' Rows run from 1 to SegmentCount. RangeChart = 0 selects the mean chart, and any other value
         ''' selects the spread chart.
         ''' </summary>
         Private Sub ComputeControlLimits2()
-            For RowIndex = 1 To Length
+            For SegmentIndex = 1 To SegmentCount
                 If _chartParams.RangeChart = 0 Then '//// Xbar chart
                     Alpha = _chartParams.ThirdMeanConstant
                     NominalCenter = InitialCenter
-                    Beta = CDbl(MathHelper2.BetaFactor(_chartParams.mincount(RowIndex), Residuals))
-                    Intercept = CDbl(MathHelper2.InterceptFactor(_chartParams.mincount(RowIndex), SubgroupWeights))
+                    Beta = CDbl(MathHelper2.BetaFactor(_chartParams.mincount(SegmentIndex), Residuals))
+                    Intercept = CDbl(MathHelper2.InterceptFactor(_chartParams.mincount(SegmentIndex), SubgroupWeights))
                     CombinedError = MathHelper.ScaleValue(NominalCenter, Intercept)
 
-                    CenterLine = CoefficientTable(RowIndex, ColumnIndex)
-                    Kurtosis = Alpha * Plane(RowIndex, ColumnIndex)
-                    Coefficient = Beta * Plane(RowIndex, ColumnIndex)
+                    CenterLine = CoefficientTable(SegmentIndex, ColumnIndex)
+                    Kurtosis = Alpha * SegmentSigmas(SegmentIndex, ColumnIndex)
+                    Coefficient = Beta * SegmentSigmas(SegmentIndex, ColumnIndex)
                     SigmaCenter = MathHelper.ScaleValue(Kurtosis, Coefficient)
                     ' Holds the outer bounds as they stood before this row updates them.
                     CarryLower = Bias
@@ -24,21 +24,21 @@ Namespace Charting
                 Else '//// R chart
                     MaxY = PreviousCenter
                     MeanSquare = _chartParams.FirstMeanConstant
-                    SigmaEstimate = MathHelper2.SigmaFactor(_chartParams.mincount(RowIndex))
-                    SecondarySigma = CDbl(MathHelper2.SecondarySigmaFactor(_chartParams.mincount(RowIndex), SigmaEstimate))
+                    SigmaEstimate = MathHelper2.SigmaFactor(_chartParams.mincount(SegmentIndex))
+                    SecondarySigma = CDbl(MathHelper2.SecondarySigmaFactor(_chartParams.mincount(SegmentIndex), SigmaEstimate))
                     CombinedSpread = MathHelper.ScaleValue(MaxY, SigmaEstimate)
                     SecondaryCombinedSpread = MathHelper.ScaleValue(MeanSquare, SecondarySigma)
 
-                    CenterLine = SecondaryCoefficients(RowIndex, ColumnIndex)
-                    Kurtosis = MeanSquare * Plane(RowIndex, ColumnIndex)
-                    Coefficient = SecondarySigma * Plane(RowIndex, ColumnIndex)
+                    CenterLine = SecondaryCoefficients(SegmentIndex, ColumnIndex)
+                    Kurtosis = MeanSquare * SegmentSigmas(SegmentIndex, ColumnIndex)
+                    Coefficient = SecondarySigma * SegmentSigmas(SegmentIndex, ColumnIndex)
                     SigmaCenter = MathHelper.ScaleValue(Kurtosis, Coefficient)
                     CarryLower = Constant
                     CarryUpper = Exponent
                 End If
 
-                _chartParams.rcenter(RowIndex) = CenterLine
-                _chartParams.rsigma(RowIndex) = SigmaCenter
+                _chartParams.rcenter(SegmentIndex) = CenterLine
+                _chartParams.rsigma(SegmentIndex) = SigmaCenter
                 '//// Primary limits
                 If _chartParams.PrimaryMult <> 0 Then
                     ' Primary limits use Kurtosis, not SigmaCenter. Example: centre 10,
@@ -56,12 +56,12 @@ Namespace Charting
                         If Bias > LowerLimit Then
                             Bias = LowerLimit
                         End If
-                        _chartParams.rbarLow(RowIndex) = LowerLimit
-                        _chartParams.rbarUp(RowIndex) = Spread
+                        _chartParams.rbarLow(SegmentIndex) = LowerLimit
+                        _chartParams.rbarUp(SegmentIndex) = Spread
                         ' Only the active chart's limits are non-zero for a row, because the other
                         ' chart's pair is cleared.
-                        _chartParams.sbarLow(RowIndex) = 0
-                        _chartParams.sbarUp(RowIndex) = 0
+                        _chartParams.sbarLow(SegmentIndex) = 0
+                        _chartParams.sbarUp(SegmentIndex) = 0
                     Else '//// R chart
                         If Exponent < Spread Then
                             Exponent = Spread
@@ -69,10 +69,10 @@ Namespace Charting
                         If Constant > LowerLimit Then
                             Constant = LowerLimit
                         End If
-                        _chartParams.rbarLow(RowIndex) = 0
-                        _chartParams.rbarUp(RowIndex) = 0
-                        _chartParams.sbarLow(RowIndex) = LowerLimit
-                        _chartParams.sbarUp(RowIndex) = Spread
+                        _chartParams.rbarLow(SegmentIndex) = 0
+                        _chartParams.rbarUp(SegmentIndex) = 0
+                        _chartParams.sbarLow(SegmentIndex) = LowerLimit
+                        _chartParams.sbarUp(SegmentIndex) = Spread
                     End If
                 End If
                 '//// Computes secondary limits
@@ -101,74 +101,74 @@ Namespace Charting
                 End If
                 ' Regression coefficients for each row go to arbar and brbar here, and to axbar
                 ' and bxbar for single observations.
-                ControlChartHelpers.ComputeRegressionLine(RowIndex, _chartParams.obscount, _chartParams.ChartType, _chartParams.RangeChart, _subgroups, _chartParams.arbar(RowIndex), _chartParams.brbar(RowIndex), _panelForm)
+                ControlChartHelpers.ComputeRegressionLine(SegmentIndex, _chartParams.obscount, _chartParams.ChartType, _chartParams.RangeChart, _subgroups, _chartParams.arbar(SegmentIndex), _chartParams.brbar(SegmentIndex), _panelForm)
                 AppHelpers.Tick()
-            Next RowIndex
+            Next SegmentIndex
         End Sub
 #End Region
 
 #Region " computes limits for Retrospective Xbar chart for single observations "
         Private Sub ComputeXbarLimits()
-            ' Spec limits go into Mass and MaxSpecLimit before the loop, which then only widens
+            ' Spec limits go into MeanPlotMin and MeanPlotMax before the loop, which then only widens
             ' the same pair. UpperSpecFlag must be exactly -1, while any non-zero LowerSpecFlag
             ' counts.
             If _chartParams.showspecs = 1 Then
                 If _chartParams.UpperSpecFlag = -1 Then '//// -1 = Upper spec present
-                    MathHelper.UpdateRange(_chartParams.UpperSpec, Mass, MaxSpecLimit)
+                    MathHelper.UpdateRange(_chartParams.UpperSpec, MeanPlotMin, MeanPlotMax)
                 End If
                 If _chartParams.LowerSpecFlag <> 0 Then
-                    MathHelper.UpdateRange(_chartParams.LowerSpec, Mass, MaxSpecLimit)
+                    MathHelper.UpdateRange(_chartParams.LowerSpec, MeanPlotMin, MeanPlotMax)
                 End If
             End If
 
             ' With a MaxCount of zero, the Double division below gives Infinity or NaN rather than
-            ' raising an error. Example: Plane 2 and MaxCount 4 give XSigma 1.
+            ' raising an error. Example: SegmentSigmas 2 and MaxCount 4 give XSigma 1.
             Baseline = Math.Sqrt(_chartParams.MaxCount)
 
-            For RowIndex = 1 To Length
+            For SegmentIndex = 1 To SegmentCount
                 ' A non-zero FixedMeanInt takes the centre from column 0 of MeanTable, otherwise
                 ' from column 1.
                 If _chartParams.FixedMeanInt <> 0 Then
-                    CenterLine = MeanTable(RowIndex, 0)
+                    CenterLine = MeanTable(SegmentIndex, 0)
                 Else
-                    CenterLine = MeanTable(RowIndex, 1)
+                    CenterLine = MeanTable(SegmentIndex, 1)
                 End If
 
-                _chartParams.XCenter(RowIndex) = CenterLine
-                _chartParams.XSigma(RowIndex) = Plane(RowIndex, ColumnIndex) / Baseline
+                _chartParams.XCenter(SegmentIndex) = CenterLine
+                _chartParams.XSigma(SegmentIndex) = SegmentSigmas(SegmentIndex, ColumnIndex) / Baseline
 
                 '//// Primary limits
                 If _chartParams.PrimaryMult <> 0 Then
-                    _chartParams.xbarUp(RowIndex) = CenterLine + _chartParams.PrimaryMult * _chartParams.XSigma(RowIndex)
-                    _chartParams.xbarLow(RowIndex) = CenterLine - _chartParams.PrimaryMult * _chartParams.XSigma(RowIndex)
+                    _chartParams.xbarUp(SegmentIndex) = CenterLine + _chartParams.PrimaryMult * _chartParams.XSigma(SegmentIndex)
+                    _chartParams.xbarLow(SegmentIndex) = CenterLine - _chartParams.PrimaryMult * _chartParams.XSigma(SegmentIndex)
 
                     ' Widens the plotting bounds with this row's own mincount rather than
                     ' Baseline, so a smaller group gives a wider band than the stored limits.
-                    ' Example: Plane 2, PrimaryMult 3, MaxCount 4 and mincount 1 give stored
+                    ' Example: SegmentSigmas 2, PrimaryMult 3, MaxCount 4 and mincount 1 give stored
                     ' limits at centre ±3 but bounds at centre ±6.
-                    Energy = _chartParams.PrimaryMult * Plane(RowIndex, ColumnIndex) / Math.Sqrt(_chartParams.mincount(RowIndex))
-                    If MaxSpecLimit < CenterLine + Energy Then
-                        MaxSpecLimit = CenterLine + Energy
+                    AxisLimitWidth = _chartParams.PrimaryMult * SegmentSigmas(SegmentIndex, ColumnIndex) / Math.Sqrt(_chartParams.mincount(SegmentIndex))
+                    If MeanPlotMax < CenterLine + AxisLimitWidth Then
+                        MeanPlotMax = CenterLine + AxisLimitWidth
                     End If
-                    If Mass > CenterLine - Energy Then
-                        Mass = CenterLine - Energy
+                    If MeanPlotMin > CenterLine - AxisLimitWidth Then
+                        MeanPlotMin = CenterLine - AxisLimitWidth
                     End If
                 End If
 
                 '//// Computes secondary limits
                 If _chartParams.SecondaryFlag <> 0 Then
-                    Drift = CenterLine + _chartParams.SecondaryMult * _chartParams.XSigma(RowIndex)
-                    Decay = CenterLine - _chartParams.SecondaryMult * _chartParams.XSigma(RowIndex)
-                    Energy = _chartParams.SecondaryMult * Plane(RowIndex, ColumnIndex) / Math.Sqrt(_chartParams.mincount(RowIndex))
-                    If MaxSpecLimit < CenterLine + Energy Then
-                        MaxSpecLimit = CenterLine + Energy
+                    SecondaryUpper = CenterLine + _chartParams.SecondaryMult * _chartParams.XSigma(SegmentIndex)
+                    SecondaryLower = CenterLine - _chartParams.SecondaryMult * _chartParams.XSigma(SegmentIndex)
+                    AxisLimitWidth = _chartParams.SecondaryMult * SegmentSigmas(SegmentIndex, ColumnIndex) / Math.Sqrt(_chartParams.mincount(SegmentIndex))
+                    If MeanPlotMax < CenterLine + AxisLimitWidth Then
+                        MeanPlotMax = CenterLine + AxisLimitWidth
                     End If
-                    If Mass > CenterLine - Energy Then
-                        Mass = CenterLine - Energy
+                    If MeanPlotMin > CenterLine - AxisLimitWidth Then
+                        MeanPlotMin = CenterLine - AxisLimitWidth
                     End If
                 End If
-                ControlChartHelpers.ComputeRegressionLine(RowIndex, _chartParams.obscount, _chartParams.ChartType, _chartParams.RangeChart, _subgroups, _chartParams.axbar(RowIndex), _chartParams.bxbar(RowIndex), _panelForm)
-            Next RowIndex
+                ControlChartHelpers.ComputeRegressionLine(SegmentIndex, _chartParams.obscount, _chartParams.ChartType, _chartParams.RangeChart, _subgroups, _chartParams.axbar(SegmentIndex), _chartParams.bxbar(SegmentIndex), _panelForm)
+            Next SegmentIndex
         End Sub
 #End Region
 

@@ -86,7 +86,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
 	''' </summary>
 	Private Cursor As Integer
 	Private RenderWidth As Integer
-	Private RenderHeight As Integer
+	Private SubgroupIndex As Integer
 	Private ScrollOffset As Integer
 	Private SelectionStart As Integer
 	Private SelectionEnd As Integer
@@ -145,7 +145,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
 	Private Exposure As Integer
 	Private Buckets() As Double
 	Private Capacity As Integer
-	Private Length As Integer
+	Private SegmentCount As Integer
 	Private Width As Integer
 	Private Height As Integer
 	Private Elevation As Integer
@@ -209,8 +209,8 @@ Partial Friend NotInheritable Class ControlChartCalculator
 	Private Covariance(,) As Double
 	Private Determinant As Double
 	Private Inverse(,) As Double
-	Private Norm As Double
-	Private Angle As Double
+	Private RLimitsMax As Double
+	Private RLimitsMin As Double
 	Private ItemCount As Integer
 	Private Reading As Double
 	Private Column As Integer
@@ -229,8 +229,8 @@ Partial Friend NotInheritable Class ControlChartCalculator
 	Private Hessian(,) As Double
 	Private Momentum As Double
 	Private Learning As Double
-	Private Decay As Double
-	Private Drift As Double
+	Private SecondaryLower As Double
+	Private SecondaryUpper As Double
 	Private Line As Integer
 	Private Palette As Integer
 	Private Surface(,) As Double
@@ -278,15 +278,15 @@ Partial Friend NotInheritable Class ControlChartCalculator
 	Private MeanTable(,) As Double
 	Private Reflection(,) As Double
 	Private Lift As Double
-	Private MaxSpecLimit As Double
-	Private Mass As Double
+	Private MeanPlotMax As Double
+	Private MeanPlotMin As Double
 	Private Pass As Integer
 	Private Residual() As Double
-	Private Energy As Double
+	Private AxisLimitWidth As Double
 	Private Context() As Object
 	Private Epoch As Integer
-	Private Pressure As Double
-	Private Temperature As Double
+	Private XLimitsMax As Double
+	Private XLimitsMin As Double
 	Private Density As Double
 	Private Humidity As Double
 	Private Arguments() As Object
@@ -339,7 +339,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
 
     ''' <summary>The exceptions section of the current segment (ControlChartHelpers.WriteRunExceptions).</summary>
     Private Sub PlotBoxChart()
-        ControlChartHelpers.WriteRunExceptions(RowIndex, _chartParams, _subgroups, GroupIds, RankOrder, Names, _labels, _rulers, Generation, _sectionLists, Iterations, EstimatorKind, _panelForm)
+        ControlChartHelpers.WriteRunExceptions(SegmentIndex, _chartParams, _subgroups, GroupIds, RankOrder, Names, _labels, _rulers, Generation, _sectionLists, Iterations, EstimatorKind, _panelForm)
     End Sub
 End Class
 End Namespace

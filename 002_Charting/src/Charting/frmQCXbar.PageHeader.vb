@@ -16,15 +16,15 @@ Namespace Charting
         Private SecondaryCoefficients(,) As Double
         Private Generation As Integer
         Private _sectionLists() As PlotData.SectionListType
-        Private RowIndex As Integer
-        Private Plane(,) As Double
+        Private SegmentIndex As Integer
+        Private SegmentSigmas(,) As Double
         Private Tags() As Integer
         Private ColumnIndex As Integer
         Private Category As Integer
 
         ''' <summary>
-        ''' Writes the Rbar or Sbar section for the subgroup row RowIndex. Every lookup below
-        ''' indexes by RowIndex, so RowIndex must be valid for Slots, Tags, Plane, both coefficient
+        ''' Writes the Rbar or Sbar section for the segment SegmentIndex. Every lookup below
+        ''' indexes by SegmentIndex, so SegmentIndex must be valid for Slots, Tags, SegmentSigmas, both coefficient
         ''' tables and the rbar/sbar limit arrays.
         ''' </summary>
         Private Sub BuildRangeSection()
@@ -35,12 +35,12 @@ Namespace Charting
                 Footer = StringTable2.GetText(179036)
                 ' Opacity and Padding carry the lower and upper control limits into the limits row
                 ' written further down. Footer carries that row's label.
-                Opacity = _chartParams.rbarLow(RowIndex)
-                Padding = _chartParams.rbarUp(RowIndex)
+                Opacity = _chartParams.rbarLow(SegmentIndex)
+                Padding = _chartParams.rbarUp(SegmentIndex)
             Else
                 Footer = StringTable2.GetText(413402)
-                Opacity = _chartParams.sbarLow(RowIndex)
-                Padding = _chartParams.sbarUp(RowIndex)
+                Opacity = _chartParams.sbarLow(SegmentIndex)
+                Padding = _chartParams.sbarUp(SegmentIndex)
             End If
             ' A range or standard deviation cannot be negative, so a lower limit computed below
             ' zero is reported as zero. The upper limit is not clamped.
@@ -67,7 +67,7 @@ Namespace Charting
             ReportPrinter.AddSection(124, 20, Generation, _sectionLists)
             ReportPrinter.ApplyTabsToSelection(_rulers(2), EstimatorKind)
             ReportPrinter.SetPosition(EstimatorKind, 0, 0)
-            ReportPrinter.WriteCell(StringTable2.GetText(874858), 0, Slots(RowIndex), Iterations, EstimatorKind)
+            ReportPrinter.WriteCell(StringTable2.GetText(874858), 0, Slots(SegmentIndex), Iterations, EstimatorKind)
             ReportPrinter.Commit(EstimatorKind)
             '
             ' ----------------------
@@ -84,27 +84,27 @@ Namespace Charting
             '
             ReportPrinter.SetPosition(EstimatorKind, 0, 0)
             ' Category 0 picks the value by ColumnIndex, and Category 1 picks it by chart type.
-            ' Any other Category writes the Plane value, then the matching column-0 coefficient
+            ' Any other Category writes the SegmentSigmas value, then the matching column-0 coefficient
             ' for the chart type.
             Select Case Category
                 Case 0
                     If (ColumnIndex = 2) Then
-                        ReportPrinter.WriteCell(StringTable2.GetText(875185), 0, CoefficientTable(RowIndex, 1), Iterations, EstimatorKind)
+                        ReportPrinter.WriteCell(StringTable2.GetText(875185), 0, CoefficientTable(SegmentIndex, 1), Iterations, EstimatorKind)
                     Else
-                        ReportPrinter.WriteCell(StringTable2.GetText(875196), 0, SecondaryCoefficients(RowIndex, 3), Iterations, EstimatorKind)
+                        ReportPrinter.WriteCell(StringTable2.GetText(875196), 0, SecondaryCoefficients(SegmentIndex, 3), Iterations, EstimatorKind)
                     End If
                 Case 1
                     If (_chartParams.RangeChart = 0) Then
-                        ReportPrinter.WriteCell(StringTable2.GetText(875185), 0, CoefficientTable(RowIndex, 1), Iterations, EstimatorKind)
+                        ReportPrinter.WriteCell(StringTable2.GetText(875185), 0, CoefficientTable(SegmentIndex, 1), Iterations, EstimatorKind)
                     Else
-                        ReportPrinter.WriteCell(StringTable2.GetText(972236), 0, SecondaryCoefficients(RowIndex, 1), Iterations, EstimatorKind)
+                        ReportPrinter.WriteCell(StringTable2.GetText(972236), 0, SecondaryCoefficients(SegmentIndex, 1), Iterations, EstimatorKind)
                     End If
                 Case Else
-                    ReportPrinter.WriteCell(StringTable2.GetText(972283), 0, Plane(RowIndex, 0), Iterations, EstimatorKind)
+                    ReportPrinter.WriteCell(StringTable2.GetText(972283), 0, SegmentSigmas(SegmentIndex, 0), Iterations, EstimatorKind)
                     If (_chartParams.RangeChart = 0) Then
-                        ReportPrinter.WriteCell(StringTable2.GetText(972342), 0, CoefficientTable(RowIndex, 0), Iterations, EstimatorKind)
+                        ReportPrinter.WriteCell(StringTable2.GetText(972342), 0, CoefficientTable(SegmentIndex, 0), Iterations, EstimatorKind)
                     Else
-                        ReportPrinter.WriteCell(StringTable2.GetText(972381), 0, SecondaryCoefficients(RowIndex, 0), Iterations, EstimatorKind)
+                        ReportPrinter.WriteCell(StringTable2.GetText(972381), 0, SecondaryCoefficients(SegmentIndex, 0), Iterations, EstimatorKind)
                     End If
             End Select
             '
@@ -121,7 +121,7 @@ Namespace Charting
             ReportPrinter.AddSection(124, 20, Generation, _sectionLists)
             ReportPrinter.ApplyTabsToSelection(_rulers(9), EstimatorKind)
             ReportPrinter.SetPosition(EstimatorKind, 0, 0)
-            ReportPrinter.WriteCell(StringTable2.GetText(1132165) & CStr(Tags(RowIndex)) & StringTable2.GetText(172067), 0, EstimatorKind)
+            ReportPrinter.WriteCell(StringTable2.GetText(1132165) & CStr(Tags(SegmentIndex)) & StringTable2.GetText(172067), 0, EstimatorKind)
             ReportPrinter.SetPosition(EstimatorKind, 1, 1)
             ReportPrinter.Commit(EstimatorKind)
             '
@@ -176,23 +176,23 @@ Namespace Charting
             Else
                 Title = ""
             End If
-            ' Each row pairs a calculated value with the Plane entry from the same column. For
-            ' example, CoefficientTable column 2 is paired with Plane column 2.
-            ReportPrinter.WriteCell(StringTable2.GetText(820417) & Title, 0, CoefficientTable(RowIndex, 2), Iterations, Plane(RowIndex, 2), Iterations, EstimatorKind)
+            ' Each row pairs a calculated value with the SegmentSigmas entry from the same column. For
+            ' example, CoefficientTable column 2 is paired with SegmentSigmas column 2.
+            ReportPrinter.WriteCell(StringTable2.GetText(820417) & Title, 0, CoefficientTable(SegmentIndex, 2), Iterations, SegmentSigmas(SegmentIndex, 2), Iterations, EstimatorKind)
             '
             If (ColumnIndex = 3) Then
                 Title = StringTable2.GetText(181313)
             Else
                 Title = ""
             End If
-            ReportPrinter.WriteCell(StringTable2.GetText(820446) & Title, 0, SecondaryCoefficients(RowIndex, 3), Iterations, Plane(RowIndex, 3), Iterations, EstimatorKind)
+            ReportPrinter.WriteCell(StringTable2.GetText(820446) & Title, 0, SecondaryCoefficients(SegmentIndex, 3), Iterations, SegmentSigmas(SegmentIndex, 3), Iterations, EstimatorKind)
             '
             If (ColumnIndex = 1) Then
                 Title = StringTable2.GetText(181313)
             Else
                 Title = ""
             End If
-            ReportPrinter.WriteCell(StringTable2.GetText(820501) & Title, 0, SecondaryCoefficients(RowIndex, 1), Iterations, Plane(RowIndex, 1), Iterations, EstimatorKind)
+            ReportPrinter.WriteCell(StringTable2.GetText(820501) & Title, 0, SecondaryCoefficients(SegmentIndex, 1), Iterations, SegmentSigmas(SegmentIndex, 1), Iterations, EstimatorKind)
             '
             ReportPrinter.Commit(EstimatorKind)
             '
@@ -215,9 +215,9 @@ Namespace Charting
                 ' ----------------------
                 '
                 ReportPrinter.SetPosition(EstimatorKind, 0, 0)
-                ' The column order here (Plane, CoefficientTable, SecondaryCoefficients) must stay
+                ' The column order here (SegmentSigmas, CoefficientTable, SecondaryCoefficients) must stay
                 ' in step with the three headings written just above.
-                ReportPrinter.WriteCell(Plane(RowIndex, 0), Iterations, CoefficientTable(RowIndex, 0), Iterations, SecondaryCoefficients(RowIndex, 0), Iterations, EstimatorKind)
+                ReportPrinter.WriteCell(SegmentSigmas(SegmentIndex, 0), Iterations, CoefficientTable(SegmentIndex, 0), Iterations, SecondaryCoefficients(SegmentIndex, 0), Iterations, EstimatorKind)
                 ReportPrinter.Commit(EstimatorKind)
             End If
             '
