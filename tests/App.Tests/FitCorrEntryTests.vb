@@ -109,7 +109,7 @@ Public Class FitCorrEntryTests
         vars(1).VarNo = 60
         SetField(arima, "Values", vars) : SetField(arima, "ValueIndex", 60)
         SetField(arima, "Order", 5) : SetField(arima, "ExtraCount", 1)
-        SetField(arima, "ColumnFactor", 1) : SetField(arima, "Axis", 10)
+        SetField(arima, "SeasonalPeriod", 1) : SetField(arima, "Axis", 10)
         SetField(arima, "Alpha", 0.0001) : SetField(arima, "Beta", 0.05)
         SetField(arima, "Document", Report("Correlogram"))
         ' Records 24 and 28 hold the two plots' settings (blank: the defaults), 25 and 29 their edit switches.

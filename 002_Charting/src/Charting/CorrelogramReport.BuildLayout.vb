@@ -29,7 +29,7 @@ Partial Friend NotInheritable Class CorrelogramReport
             ReportPrinter.AddSection(124, 16, RunLength, Sections)
             If Pivot = 1 Then
                 LayerCount = 1
-                If ColumnFactor > 1 Then
+                If SeasonalPeriod > 1 Then
                     ' Slice starts one below Stride because it is incremented before its first
                     ' use.
                     Slice = Stride - 1
@@ -38,7 +38,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                     Cursor = Extent - 1
                 End If
             Else
-                If ColumnFactor > 1 Then
+                If SeasonalPeriod > 1 Then
                     Slice = Stride - 1
                     Cursor = Extent
                     ' Rows up to SeriesLength are not printed in this mode, but Cursor and Slice
@@ -102,7 +102,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                 ReDim Cells(8)
                 Cells(1) = Indices(LastIndex)
                 Bucket = 1
-                If ColumnFactor > 1 Then
+                If SeasonalPeriod > 1 Then
                     ' Slice counts up to TieGroupSize, then wraps to 1 and advances Cursor. With
                     ' Stride 1, Extent 1 and TieGroupSize 3, the labels run 1,1 then 1,2 then 1,3
                     ' then 2,1, with the separator text between the two parts.

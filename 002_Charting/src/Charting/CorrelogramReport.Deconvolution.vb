@@ -2,21 +2,21 @@ Namespace Charting
 Partial Friend NotInheritable Class CorrelogramReport
 
     Private Sub RunDeconvolution()
-        Layer = PrimaryCount + Gap * ColumnFactor + Batch + Track * ColumnFactor
-        Column = Chunk + Lane * ColumnFactor + Batch + Track * ColumnFactor
-        Inputs = New Double(Layer) {}
-        Proportions = New Double(Column) {}
+        ExpandedArOrder = ArOrder + SeasonalArOrder * SeasonalPeriod + DiffOrder + SeasonalDiffOrder * SeasonalPeriod
+        ExpandedMaOrder = MaOrder + SeasonalMaOrder * SeasonalPeriod + DiffOrder + SeasonalDiffOrder * SeasonalPeriod
+        ExpandedAr = New Double(ExpandedArOrder) {}
+        ExpandedMa = New Double(ExpandedMaOrder) {}
         Dim lagCount As Integer = MathHelper.ScaleValue(ExtraCount, 1)
         Row = lagCount
-        Outputs = New Double(Row) {}
+        PsiWeights = New Double(Row) {}
 
-        Call ArimaModule.ComputeMaPolynomial(Row, PrimaryCount, Gap, Batch, Track, ColumnFactor, Chunk, Lane, Layer, Column, Medians, Means, Quantiles, QuaternaryWeights, Outputs, Inputs, Proportions)
+        Call ArimaModule.ComputeMaPolynomial(Row, ArOrder, SeasonalArOrder, DiffOrder, SeasonalDiffOrder, SeasonalPeriod, MaOrder, SeasonalMaOrder, ExpandedArOrder, ExpandedMaOrder, ArCoefficients, SeasonalArCoefficients, MaCoefficients, SeasonalMaCoefficients, PsiWeights, ExpandedAr, ExpandedMa)
 
 
         Call ComputeResiduals()
 
         Cell = Marker
-        BandWidth = Layer + Column + 4
+        BandWidth = ExpandedArOrder + ExpandedMaOrder + 4
         Flag = BandWidth + 1 + Cell + BandWidth + 2
         Predictions = New Double(Flag) {}
         ScratchA = New Double(Flag) {}
@@ -37,7 +37,7 @@ Partial Friend NotInheritable Class CorrelogramReport
             End If
 
         Next Me.Count
-        Call ArimaModule.ForwardBackwardPass(ScratchA, Predictions, Lower, Inputs, Means, Proportions, QuaternaryWeights, 1, Offset2, Cell, Flag, BandWidth, Layer, Column, 0, 0, ResultValue)
+        Call ArimaModule.ForwardBackwardPass(ScratchA, Predictions, Lower, ExpandedAr, SeasonalArCoefficients, ExpandedMa, SeasonalMaCoefficients, 1, Offset2, Cell, Flag, BandWidth, ExpandedArOrder, ExpandedMaOrder, 0, 0, ResultValue)
         ' A result of -100 ends the run before forecasts are built, and Sequence is left unset.
         If (ResultValue = -100.0#) Then
 
@@ -52,25 +52,25 @@ Partial Friend NotInheritable Class CorrelogramReport
         For Me.Count = 1 To Position2
             Bucket = Me.Count + Offset2
 
-            For Me.InnerIndex = 1 To Layer
+            For Me.InnerIndex = 1 To ExpandedArOrder
                 [Step] = Bucket - Me.InnerIndex
                 ' A lag that falls inside the observed span reads the filtered series. Beyond it,
                 ' earlier forecasts are used; Count - InnerIndex is then above Cell, so the index
                 ' stays positive.
                 If ([Step] <= Cell + Offset2) Then
-                    Weights(Me.Count) = Weights(Me.Count) + Inputs(Me.InnerIndex) * Predictions([Step])
+                    Weights(Me.Count) = Weights(Me.Count) + ExpandedAr(Me.InnerIndex) * Predictions([Step])
                 Else
-                    Weights(Me.Count) = Weights(Me.Count) + Inputs(Me.InnerIndex) * Weights(Me.Count - Me.InnerIndex)
+                    Weights(Me.Count) = Weights(Me.Count) + ExpandedAr(Me.InnerIndex) * Weights(Me.Count - Me.InnerIndex)
                 End If
 
             Next Me.InnerIndex
 
-            For Me.InnerIndex = 1 To Column
+            For Me.InnerIndex = 1 To ExpandedMaOrder
                 [Step] = Bucket - Me.InnerIndex
                 ' Moving-average terms count only inside the observed span. Past it, their
                 ' contribution is dropped.
                 If ([Step] <= Cell + Offset2) Then
-                    Weights(Me.Count) = Weights(Me.Count) - Proportions(Me.InnerIndex) * ScratchA([Step])
+                    Weights(Me.Count) = Weights(Me.Count) - ExpandedMa(Me.InnerIndex) * ScratchA([Step])
                 End If
 
             Next Me.InnerIndex
@@ -98,12 +98,12 @@ Partial Friend NotInheritable Class CorrelogramReport
         Spans2 = New Double(Position2) {}
         Cumulative = New Double(Position2) {}
         Differences = New Double(lagCount) {}
-        Differences(0) = Energy
+        Differences(0) = ResidualVariance
 
         For Me.Bucket = 1 To lagCount
-            ' This is a running sum of Energy times squared weights, square-rooted below. With
-            ' Energy 2 and Outputs(1) 0.5, entry 1 is 2.5, which becomes about 1.58.
-            Differences(Me.Bucket) = Differences(Me.Bucket - 1) + Energy * Outputs(Me.Bucket) * Outputs(Me.Bucket)
+            ' This is a running sum of ResidualVariance times squared weights, square-rooted below. With
+            ' ResidualVariance 2 and PsiWeights(1) 0.5, entry 1 is 2.5, which becomes about 1.58.
+            Differences(Me.Bucket) = Differences(Me.Bucket - 1) + ResidualVariance * PsiWeights(Me.Bucket) * PsiWeights(Me.Bucket)
         Next
 
         Call AppHelpers.Tick()
@@ -216,9 +216,9 @@ Partial Friend NotInheritable Class CorrelogramReport
     End Sub
 
     Private Sub RunIterations()
-        Phase = 1
+        DiffLag = 1
 
-        For Me.Cycle = 1 To Batch
+        For Me.Cycle = 1 To DiffOrder
             DifferenceSeries()
 
             If (Len(ErrorMessage) > 0) Then Exit Sub
@@ -227,10 +227,10 @@ Partial Friend NotInheritable Class CorrelogramReport
 
         Call AppHelpers.Tick()
 
-        Phase = ColumnFactor
+        DiffLag = SeasonalPeriod
 
-        ' The Batch passes at lag 1 run first, then the Track passes at lag ColumnFactor.
-        For Me.Cycle = 1 To Track
+        ' The DiffOrder passes at lag 1 run first, then the SeasonalDiffOrder passes at lag SeasonalPeriod.
+        For Me.Cycle = 1 To SeasonalDiffOrder
             DifferenceSeries()
 
             If (Len(ErrorMessage) > 0) Then Exit Sub
@@ -241,17 +241,17 @@ Partial Friend NotInheritable Class CorrelogramReport
 
     Private Sub DifferenceSeries()
         ' Stations shrinks before the length check and stays reduced if the check fails.
-        Stations = Stations - Phase
-        If (Stations < PrimaryCount + Chunk + Gap + Lane) Then
+        Stations = Stations - DiffLag
+        If (Stations < ArOrder + MaOrder + SeasonalArOrder + SeasonalMaOrder) Then
             ErrorMessage = StringTable2.GetText(807484)
             Exit Sub
         End If
 
         For Me.LastIndex = 1 To Stations
             ' An ascending in-place update is safe because each step reads index LastIndex +
-            ' Phase, which has not yet been overwritten. For example, 3, 5, 9 at lag 1 becomes 2,
+            ' DiffLag, which has not yet been overwritten. For example, 3, 5, 9 at lag 1 becomes 2,
             ' 4, and Stations drops to 2.
-            InitialValues(Me.LastIndex) = InitialValues(Me.LastIndex + Phase) - InitialValues(Me.LastIndex)
+            InitialValues(Me.LastIndex) = InitialValues(Me.LastIndex + DiffLag) - InitialValues(Me.LastIndex)
 
         Next
 

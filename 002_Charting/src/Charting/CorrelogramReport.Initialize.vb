@@ -16,31 +16,31 @@ Partial Friend NotInheritable Class CorrelogramReport
 
         'Initialization
 
-        Medians = New Double(PrimaryCount) {} 'the [base orders+1] elements in the array are not used
-        Quantiles = New Double(Chunk) {} 'the [base orders+1] elements in the array are not used
-        Means = New Double(Gap) {} 'the [base orders+1] elements in the array are not used
-        QuaternaryWeights = New Double(Lane) {} 'the [base orders+1] elements in the array are not used
-        For Bucket = 1 To PrimaryCount
-            Medians(Bucket) = 0.1
+        ArCoefficients = New Double(ArOrder) {} 'the [base orders+1] elements in the array are not used
+        MaCoefficients = New Double(MaOrder) {} 'the [base orders+1] elements in the array are not used
+        SeasonalArCoefficients = New Double(SeasonalArOrder) {} 'the [base orders+1] elements in the array are not used
+        SeasonalMaCoefficients = New Double(SeasonalMaOrder) {} 'the [base orders+1] elements in the array are not used
+        For Bucket = 1 To ArOrder
+            ArCoefficients(Bucket) = 0.1
         Next Bucket
-        For Bucket = 1 To Gap
-            Means(Bucket) = 0.1
+        For Bucket = 1 To SeasonalArOrder
+            SeasonalArCoefficients(Bucket) = 0.1
         Next Bucket
-        For Bucket = 1 To Chunk
-            Quantiles(Bucket) = 0.1
+        For Bucket = 1 To MaOrder
+            MaCoefficients(Bucket) = 0.1
         Next Bucket
-        For Bucket = 1 To Lane
-            QuaternaryWeights(Bucket) = 0.1
+        For Bucket = 1 To SeasonalMaOrder
+            SeasonalMaCoefficients(Bucket) = 0.1
         Next Bucket
         Cell = Stations
-        If Gap + Lane = 0 Then
-            BandWidth = 4 * (PrimaryCount + Chunk)
+        If SeasonalArOrder + SeasonalMaOrder = 0 Then
+            BandWidth = 4 * (ArOrder + MaOrder)
         Else
-            BandWidth = 2 * (PrimaryCount + Chunk) + _
-            (Gap * ColumnFactor + Lane * ColumnFactor) + 1
+            BandWidth = 2 * (ArOrder + MaOrder) + _
+            (SeasonalArOrder * SeasonalPeriod + SeasonalMaOrder * SeasonalPeriod) + 1
         End If
         ' Total working length is BandWidth+1 leading slots, Cell data slots and BandWidth+2
-        ' trailing slots. With PrimaryCount=1, Chunk=1, Gap=Lane=0 and Cell=100, BandWidth=8 and
+        ' trailing slots. With ArOrder=1, MaOrder=1, SeasonalArOrder=SeasonalMaOrder=0 and Cell=100, BandWidth=8 and
         ' Flag=119. The data then sit at 10..109.
         Flag = BandWidth + 1 + Cell + BandWidth + 2
 
@@ -54,30 +54,30 @@ Partial Friend NotInheritable Class CorrelogramReport
         Next Count
         Call AppHelpers.Tick()
 
-        MatrixSize = PrimaryCount + Gap + Chunk + Lane
+        MatrixSize = ArOrder + SeasonalArOrder + MaOrder + SeasonalMaOrder
         RecordIds = New Double(MatrixSize) {}
         Categories = New String(MatrixSize) {}
         Pass = 0
         ' Pass runs across all four loops, so labels fill 1..MatrixSize in this order.
-        For Bucket = 1 To PrimaryCount
+        For Bucket = 1 To ArOrder
             Pass = Pass + 1
             RecordIds(Pass) = 1000 + Bucket
             Categories(Pass) = StringTable2.GetText(807618) + CStr(Bucket) + StringTable2.GetText(36886)
         Next Bucket
         Call AppHelpers.Tick()
-        For Bucket = 1 To Gap
+        For Bucket = 1 To SeasonalArOrder
             Pass = Pass + 1
             RecordIds(Pass) = 2000 + Bucket
             Categories(Pass) = StringTable2.GetText(807625) + CStr(Bucket) + StringTable2.GetText(36886)
         Next Bucket
         Call AppHelpers.Tick()
-        For Bucket = 1 To Chunk
+        For Bucket = 1 To MaOrder
             Pass = Pass + 1
             RecordIds(Pass) = 3000 + Bucket
             Categories(Pass) = StringTable2.GetText(807634) + CStr(Bucket) + StringTable2.GetText(36886)
         Next Bucket
         Call AppHelpers.Tick()
-        For Bucket = 1 To Lane
+        For Bucket = 1 To SeasonalMaOrder
             Pass = Pass + 1
             RecordIds(Pass) = 4000 + Bucket
             Categories(Pass) = StringTable2.GetText(807641) + CStr(Bucket) + StringTable2.GetText(36886)
@@ -95,7 +95,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 
         Covariance = New Double(ReducedSize + 1, Axis + 1) {}
 
-        Call ArimaModule.ForwardBackwardPass(ScratchA, Predictions, Lower, Medians, Means, Quantiles, QuaternaryWeights, ColumnFactor, Offset2, Cell, Flag, BandWidth, PrimaryCount, Chunk, Gap, Lane, ResultValue)
+        Call ArimaModule.ForwardBackwardPass(ScratchA, Predictions, Lower, ArCoefficients, SeasonalArCoefficients, MaCoefficients, SeasonalMaCoefficients, SeasonalPeriod, Offset2, Cell, Flag, BandWidth, ArOrder, MaOrder, SeasonalArOrder, SeasonalMaOrder, ResultValue)
         ' A result of -100 means the pass failed, and no fit is attempted.
         If ResultValue = -100 Then
             Call ReportFitFailure()
@@ -131,7 +131,7 @@ Partial Friend NotInheritable Class CorrelogramReport
                 If Len(ErrorMessage) > 0 Then
                     Exit Sub
                 End If
-                Call ArimaModule.ForwardBackwardPass(ScratchA, Predictions, Lower, Medians, Means, Quantiles, QuaternaryWeights, ColumnFactor, Offset2, Cell, Flag, BandWidth, PrimaryCount, Chunk, Gap, Lane, ResultValue)
+                Call ArimaModule.ForwardBackwardPass(ScratchA, Predictions, Lower, ArCoefficients, SeasonalArCoefficients, MaCoefficients, SeasonalMaCoefficients, SeasonalPeriod, Offset2, Cell, Flag, BandWidth, ArOrder, MaOrder, SeasonalArOrder, SeasonalMaOrder, ResultValue)
                 If ResultValue = -100 Then
                     Call ReportFitFailure()
                     Exit Sub
@@ -157,7 +157,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 
 IterationsDone:
         ' Residual variance is the sum of squares over Stations minus the parameter count.
-        Energy = ResultValue / (Stations - PrimaryCount - Chunk - Gap - Lane)
+        ResidualVariance = ResultValue / (Stations - ArOrder - MaOrder - SeasonalArOrder - SeasonalMaOrder)
 
         ' The parentheses pass ScaleFactor by value, so the call cannot change it.
         Call MatrixPrinter.InvertGaussJordan(CorrelationMatrix, MatrixSize, Damping, (ScaleFactor))
@@ -167,7 +167,7 @@ IterationsDone:
         DiagonalRoots = New Double(MatrixSize) {}
         For Bucket = 1 To MatrixSize
             ' Uses the unscaled diagonal, which must happen before it is overwritten below.
-            DiagonalRoots(Bucket) = Math.Sqrt(Energy * CorrelationMatrix(Bucket, Bucket))
+            DiagonalRoots(Bucket) = Math.Sqrt(ResidualVariance * CorrelationMatrix(Bucket, Bucket))
             For InnerIndex = Bucket + 1 To MatrixSize
                 If CorrelationMatrix(Bucket, Bucket) > ReportSettings.Tolerance And CorrelationMatrix(InnerIndex, InnerIndex) > ReportSettings.Tolerance Then
                     CorrelationMatrix(Bucket, InnerIndex) = CorrelationMatrix(Bucket, InnerIndex) / Math.Sqrt(CorrelationMatrix(Bucket, Bucket) * CorrelationMatrix(InnerIndex, InnerIndex))

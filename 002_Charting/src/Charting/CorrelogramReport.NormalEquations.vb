@@ -59,20 +59,20 @@ Partial Friend NotInheritable Class CorrelogramReport
             ' correction for each parameter.
             Rates(Bucket) = Rates(Bucket) / Multipliers(Bucket)
             ' Each RecordIds entry encodes an array and an index as rank*1000+index, e.g. 2005
-            ' gives Rank 2 (Means) and index 5. Any rank other than 1 to 3 goes to
-            ' QuaternaryWeights.
+            ' gives Rank 2 (SeasonalArCoefficients) and index 5. Any rank other than 1 to 3 goes to
+            ' SeasonalMaCoefficients.
             Rank = Int(RecordIds(Bucket) / 1000)
             LastIndex = RecordIds(Bucket) - Rank * 1000
 
             Select Case Rank
                 Case 1
-                    Medians(LastIndex) = Medians(LastIndex) + Rates(Bucket)
+                    ArCoefficients(LastIndex) = ArCoefficients(LastIndex) + Rates(Bucket)
                 Case 2
-                    Means(LastIndex) = Means(LastIndex) + Rates(Bucket)
+                    SeasonalArCoefficients(LastIndex) = SeasonalArCoefficients(LastIndex) + Rates(Bucket)
                 Case 3
-                    Quantiles(LastIndex) = Quantiles(LastIndex) + Rates(Bucket)
+                    MaCoefficients(LastIndex) = MaCoefficients(LastIndex) + Rates(Bucket)
                 Case Else
-                    QuaternaryWeights(LastIndex) = QuaternaryWeights(LastIndex) + Rates(Bucket)
+                    SeasonalMaCoefficients(LastIndex) = SeasonalMaCoefficients(LastIndex) + Rates(Bucket)
             End Select
         Next Bucket
 #End Region
@@ -98,29 +98,29 @@ Partial Friend NotInheritable Class CorrelogramReport
             LastIndex = RecordIds(Bucket) - Rank * 1000
             Select Case Rank
                 Case 1
-                    Moment = Medians(LastIndex)
+                    Moment = ArCoefficients(LastIndex)
 
                     ' Only this one parameter is shifted by ConvergenceStep, so the following pass
                     ' measures its effect alone; it must be restored before the next one is
                     ' shifted.
-                    Medians(LastIndex) = Medians(LastIndex) + ConvergenceStep
+                    ArCoefficients(LastIndex) = ArCoefficients(LastIndex) + ConvergenceStep
 
                 Case 2
-                    Moment = Means(LastIndex)
-                    Means(LastIndex) = Means(LastIndex) + ConvergenceStep
+                    Moment = SeasonalArCoefficients(LastIndex)
+                    SeasonalArCoefficients(LastIndex) = SeasonalArCoefficients(LastIndex) + ConvergenceStep
                 Case 3
-                    Moment = Quantiles(LastIndex)
-                    Quantiles(LastIndex) = Quantiles(LastIndex) + ConvergenceStep
+                    Moment = MaCoefficients(LastIndex)
+                    MaCoefficients(LastIndex) = MaCoefficients(LastIndex) + ConvergenceStep
                 Case Else
-                    Moment = QuaternaryWeights(LastIndex)
-                    QuaternaryWeights(LastIndex) = QuaternaryWeights(LastIndex) + ConvergenceStep
+                    Moment = SeasonalMaCoefficients(LastIndex)
+                    SeasonalMaCoefficients(LastIndex) = SeasonalMaCoefficients(LastIndex) + ConvergenceStep
 
             End Select
 
 
-            Call ArimaModule.ForwardBackwardPass(CurrentVector, Predictions, Lower, Medians, Means, Quantiles,
-                                                 QuaternaryWeights, ColumnFactor, Offset2, Cell,
-                                                Flag, BandWidth, PrimaryCount, Chunk, Gap, Lane, ResultValue)
+            Call ArimaModule.ForwardBackwardPass(CurrentVector, Predictions, Lower, ArCoefficients, SeasonalArCoefficients, MaCoefficients,
+                                                 SeasonalMaCoefficients, SeasonalPeriod, Offset2, Cell,
+                                                Flag, BandWidth, ArOrder, MaOrder, SeasonalArOrder, SeasonalMaOrder, ResultValue)
 
             Call AppHelpers.Tick()
 
@@ -132,13 +132,13 @@ Partial Friend NotInheritable Class CorrelogramReport
             ' restore the value which has already been updated
             Select Case Rank
                 Case 1
-                    Medians(LastIndex) = Moment
+                    ArCoefficients(LastIndex) = Moment
                 Case 2
-                    Means(LastIndex) = Moment
+                    SeasonalArCoefficients(LastIndex) = Moment
                 Case 3
-                    Quantiles(LastIndex) = Moment
+                    MaCoefficients(LastIndex) = Moment
                 Case Else
-                    QuaternaryWeights(LastIndex) = Moment
+                    SeasonalMaCoefficients(LastIndex) = Moment
             End Select
 
             For InnerIndex = 1 To Flag
@@ -178,13 +178,13 @@ Partial Friend NotInheritable Class CorrelogramReport
             LastIndex = RecordIds(Bucket) - Rank * 1000
             Select Case Rank
                 Case 1
-                    Medians(LastIndex) = Medians(LastIndex) - Rates(Bucket)
+                    ArCoefficients(LastIndex) = ArCoefficients(LastIndex) - Rates(Bucket)
                 Case 2
-                    Means(LastIndex) = Means(LastIndex) - Rates(Bucket)
+                    SeasonalArCoefficients(LastIndex) = SeasonalArCoefficients(LastIndex) - Rates(Bucket)
                 Case 3
-                    Quantiles(LastIndex) = Quantiles(LastIndex) - Rates(Bucket)
+                    MaCoefficients(LastIndex) = MaCoefficients(LastIndex) - Rates(Bucket)
                 Case Else
-                    QuaternaryWeights(LastIndex) = QuaternaryWeights(LastIndex) - Rates(Bucket)
+                    SeasonalMaCoefficients(LastIndex) = SeasonalMaCoefficients(LastIndex) - Rates(Bucket)
             End Select
         Next
     End Sub

@@ -16,8 +16,8 @@ Partial Friend NotInheritable Class CorrelogramReport
 #Region "  Block K  "
     Private Sub InitializeLayout()
         'Temp totals
-        Ordinal = Chunk + Lane
-        EndIndex = PrimaryCount + Gap
+        Ordinal = MaOrder + SeasonalMaOrder
+        EndIndex = ArOrder + SeasonalArOrder
 
         Dim RowFirst As Integer
         Dim RowFinal As Integer
@@ -74,21 +74,21 @@ Partial Friend NotInheritable Class CorrelogramReport
 
         For Bucket = 1 To EndIndex
 
-            If Bucket <= PrimaryCount Then
+            If Bucket <= ArOrder Then
                 StartIndex = Bucket
                 SegmentCount = 1
 
-                Bias = Medians(Bucket)
+                Bias = ArCoefficients(Bucket)
                 Gain = DiagonalRoots(Bucket)
 
                 Comment = "Table X2.1-" & CStr(StartIndex) & " "
 
             Else
-                ' Rows after PrimaryCount restart at 1 for Means, so Means needs at least Gap
+                ' Rows after ArOrder restart at 1 for SeasonalArCoefficients, so SeasonalArCoefficients needs at least SeasonalArOrder
                 ' entries.
-                StartIndex = Bucket - PrimaryCount
-                SegmentCount = ColumnFactor
-                Bias = Means(StartIndex)
+                StartIndex = Bucket - ArOrder
+                SegmentCount = SeasonalPeriod
+                Bias = SeasonalArCoefficients(StartIndex)
                 Gain = DiagonalRoots(Bucket)
 
                 Comment = "Table X2.2-" & CStr(StartIndex) & " "
@@ -111,11 +111,11 @@ Partial Friend NotInheritable Class CorrelogramReport
 
         For Bucket = 1 To Ordinal
 
-            If Bucket <= Chunk Then
+            If Bucket <= MaOrder Then
                 Mode = Bucket
                 Stage = 1
 
-                Ceiling = Quantiles(Bucket)
+                Ceiling = MaCoefficients(Bucket)
                 ' DiagonalRoots is read past the first EndIndex entries here, so it must hold at
                 ' least EndIndex + Ordinal values.
                 Ratio = DiagonalRoots(Bucket + EndIndex)
@@ -123,9 +123,9 @@ Partial Friend NotInheritable Class CorrelogramReport
                 Caption = "Table X3.1-" & CStr(Mode) & " "
 
             Else
-                Mode = Bucket - Chunk
-                Stage = ColumnFactor
-                Ceiling = QuaternaryWeights(Mode)
+                Mode = Bucket - MaOrder
+                Stage = SeasonalPeriod
+                Ceiling = SeasonalMaCoefficients(Mode)
                 Ratio = DiagonalRoots(Bucket + EndIndex)
 
                 Caption = "Table X3.2-" & CStr(Mode) & " "
@@ -158,30 +158,30 @@ Partial Friend NotInheritable Class CorrelogramReport
 
         Index = 0
         ' Index stops at 4, so at most four values fill rows 2 to 5 across all four loops. Once
-        ' full, each later loop exits on its first pass. With PrimaryCount 3 and Gap 2, three
+        ' full, each later loop exits on its first pass. With ArOrder 3 and SeasonalArOrder 2, three
         ' medians and one mean are stored.
-        For Bucket = 1 To PrimaryCount
+        For Bucket = 1 To ArOrder
             Index = Index + 1
             If Index > 4 Then Exit For
-            Covariance(Index + 1, IterationIndex + 1) = Medians(Bucket)
+            Covariance(Index + 1, IterationIndex + 1) = ArCoefficients(Bucket)
         Next
 
-        For Bucket = 1 To Gap
+        For Bucket = 1 To SeasonalArOrder
             Index = Index + 1
             If Index > 4 Then Exit For
-            Covariance(Index + 1, IterationIndex + 1) = Means(Bucket)
+            Covariance(Index + 1, IterationIndex + 1) = SeasonalArCoefficients(Bucket)
         Next
 
-        For Bucket = 1 To Chunk
+        For Bucket = 1 To MaOrder
             Index = Index + 1
             If Index > 4 Then Exit For
-            Covariance(Index + 1, IterationIndex + 1) = Quantiles(Bucket)
+            Covariance(Index + 1, IterationIndex + 1) = MaCoefficients(Bucket)
         Next
 
-        For Bucket = 1 To Lane
+        For Bucket = 1 To SeasonalMaOrder
             Index = Index + 1
             If Index > 4 Then Exit For
-            Covariance(Index + 1, IterationIndex + 1) = QuaternaryWeights(Bucket)
+            Covariance(Index + 1, IterationIndex + 1) = SeasonalMaCoefficients(Bucket)
         Next
 
     End Sub

@@ -93,19 +93,19 @@ Partial Friend NotInheritable Class CorrelogramReport
         ReportPrinter.AddSection(124, 5, RunLength, Sections)
         ReportPrinter.SetPosition(Document, 0, 0)
         ReportPrinter.ApplyTabsToSelection(Rulers(9), Document)
-        ' For example, Energy 2, Stations 100 and the five subtracted counts summing to 10 give a
+        ' For example, ResidualVariance 2, Stations 100 and the five subtracted counts summing to 10 give a
         ' Load of 180.
-        Load = Energy * (Stations - PrimaryCount - Chunk - Gap - Lane)
+        Load = ResidualVariance * (Stations - ArOrder - MaOrder - SeasonalArOrder - SeasonalMaOrder)
         Pressure = 0.0#
         ' The Moisture guard avoids division by zero and leaves the result at 0. With Load 180 and
         ' Moisture 200, the result is 100 * (1 - 0.9) = 10.
         If Moisture > 0.0# Then Pressure = 100.0# * (1.0# - Load / Moisture)
-        Tag = (ResourceStrings.GetString(37187) & PrimaryCount & ResourceStrings.GetString(37146) & Batch & ResourceStrings.GetString(37146) & Chunk & ResourceStrings.GetString(36886))
+        Tag = (ResourceStrings.GetString(37187) & ArOrder & ResourceStrings.GetString(37146) & DiffOrder & ResourceStrings.GetString(37146) & MaOrder & ResourceStrings.GetString(36886))
         FormatHelpers.ReplaceString(Tag, ResourceStrings.GetString(50052))
-        If ColumnFactor = 0 Then
+        If SeasonalPeriod = 0 Then
             Name = ResourceStrings.GetString(808293)
         Else
-            Name = (ResourceStrings.GetString(37187) & Gap & ResourceStrings.GetString(37146) & Track & ResourceStrings.GetString(37146) & Lane & ResourceStrings.GetString(808342) & ColumnFactor)
+            Name = (ResourceStrings.GetString(37187) & SeasonalArOrder & ResourceStrings.GetString(37146) & SeasonalDiffOrder & ResourceStrings.GetString(37146) & SeasonalMaOrder & ResourceStrings.GetString(808342) & SeasonalPeriod)
         End If
 
         ReportPrinter.WriteCell((_labels(48)), 0, Header, 0, Document)
@@ -137,9 +137,9 @@ Partial Friend NotInheritable Class CorrelogramReport
         ReportPrinter.WriteCell(ResourceStrings.GetString(723139), 0, IterationIndex, CellWidth, Document)
         ReportPrinter.WriteCell(ResourceStrings.GetString(734830), 0, FormatHelpers.FormatNumber(Pressure, ResourceStrings.GetString(802553)), CellWidth, Document)
         ReportPrinter.WriteCell(ResourceStrings.GetString(735374), 0, Load, CellWidth, Document)
-        ReportPrinter.WriteCell(ResourceStrings.GetString(735421), 0, Energy, CellWidth, Document)
-        ' A negative Energy gives NaN.
-        ReportPrinter.WriteCell(ResourceStrings.GetString(735456), 0, Math.Sqrt(Energy), CellWidth, Document)
+        ReportPrinter.WriteCell(ResourceStrings.GetString(735421), 0, ResidualVariance, CellWidth, Document)
+        ' A negative ResidualVariance gives NaN.
+        ReportPrinter.WriteCell(ResourceStrings.GetString(735456), 0, Math.Sqrt(ResidualVariance), CellWidth, Document)
         If IterationIndex >= Axis Then ReportPrinter.WriteCell(ResourceStrings.GetString(808696), 0, Document)
         ReportPrinter.Commit(Document)
 

@@ -46,7 +46,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private IterationIndex As Integer
 	Private Pass As Integer
 	Private Cycle As Integer
-	Private Phase As Integer
+	Private DiffLag As Integer
 	Private Moisture As Double
 	Private Density As Double
 	Private Viscosity As Double
@@ -57,7 +57,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Sequence As Integer
 	Private Angle As Double
 	Private Force As Double
-	Private Energy As Double
+	Private ResidualVariance As Double
 	Private Power As Double
 	Private Momentum As Double
 	Private Speed As Double
@@ -70,8 +70,8 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private BandWidth As Integer
 	Private Cell As Integer
 	Private Row As Integer
-	Private Column As Integer
-	Private Layer As Integer
+	Private ExpandedMaOrder As Integer
+	Private ExpandedArOrder As Integer
 	Private Heat As Double
 	Private Delta As Double
 	Private MatrixSize As Integer
@@ -134,16 +134,16 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private ExtraCount As Integer
 	Private Extent As Integer
 	Private Stride As Integer
-	Private ColumnFactor As Integer
+	Private SeasonalPeriod As Integer
 	Private TieGroupSize As Integer
 	Private Band As Integer
 	Private Shelf As Integer
-	Private Lane As Integer
-	Private Track As Integer
-	Private Gap As Integer
-	Private Chunk As Integer
-	Private Batch As Integer
-	Private PrimaryCount As Integer
+	Private SeasonalMaOrder As Integer
+	Private SeasonalDiffOrder As Integer
+	Private SeasonalArOrder As Integer
+	Private MaOrder As Integer
+	Private DiffOrder As Integer
+	Private ArOrder As Integer
 	Private UseLog As Integer
 	Private Document As PlotData.HeType
 	Private Cells() As Object
@@ -170,10 +170,10 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Deviations() As Double
 	Private Knots() As Double
 	Private Categories() As String
-	Private Medians() As Double
-	Private Quantiles() As Double
-	Private Means() As Double
-	Private QuaternaryWeights() As Double
+	Private ArCoefficients() As Double
+	Private MaCoefficients() As Double
+	Private SeasonalArCoefficients() As Double
+	Private SeasonalMaCoefficients() As Double
 	Private CorrelationMatrix(,) As Double
 	Private Vector() As Double
 	Private Covariance(,) As Double
@@ -183,7 +183,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Coefficients() As Double
 	Private Multipliers() As Double
 	Private Lambdas() As Double
-	Private Proportions() As Double
+	Private ExpandedMa() As Double
 	Private Spans2() As Double
 	Private Cumulative() As Double
 	Private Differences() As Double
@@ -197,8 +197,8 @@ Partial Friend NotInheritable Class CorrelogramReport
 	Private Indexes() As Integer
 	Private Entries() As PlotData.VariableInfo
 	Private Panel As BRAVATRO.PanelFrm
-	Private Inputs() As Double
-	Private Outputs() As Double
+	Private ExpandedAr() As Double
+	Private PsiWeights() As Double
 	Private Begin As Integer
 	Private Method As Integer
 	Private [Variant] As Integer
@@ -319,7 +319,7 @@ Partial Friend NotInheritable Class CorrelogramReport
 				If Samples(LastIndex) > 0 Then Samples(LastIndex) = MathHelper.LogValue(Samples(LastIndex))
 			Next
 		End If
-		If ColumnFactor > 1 Then
+		If SeasonalPeriod > 1 Then
 			Slice = Stride - 1
 			Cursor = Extent
 		Else
