@@ -38,7 +38,7 @@ Public Class CombinatorialBoxPlot2Tests
         For Each flag In {"_mainFlag", "_stepFlag", "_checkFlag", "_extraFlag"}
             SetField(c, flag, 1)
         Next
-        SetField(c, "Combined", "A^B") : SetField(c, "_bottomIndex", 10) : SetField(c, "_drift", 0.0001)
+        SetField(c, "Combined", "A^B") : SetField(c, "_maxPasses", 10) : SetField(c, "_convergenceTolerance", 0.0001)
         Dim document As New PlotData.HeType
         document.PageTitle.Title = "Log-linear models" : document.FirstTopTitle = 1
         SetField(c, "_document", document)

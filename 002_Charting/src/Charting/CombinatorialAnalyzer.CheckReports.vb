@@ -3,9 +3,9 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
 
     ''' <summary>
     ''' The convergence check of the proportional fitting of the model (IterativeProportionalFit): one row per
-    ''' pass with the largest difference between observed and fitted margins (_curvatures, passes 1
-    ''' to _maxCount). A fit that failed (_pivotIndex: 1 a bad margin, 2 a table too large, 3 no
-    ''' convergence within _bottomIndex passes, 4 bad counts) leaves an error with its code, which
+    ''' pass with the largest difference between observed and fitted margins (_passChanges, passes 1
+    ''' to _passesUsed). A fit that failed (_fitErrorCode: 1 a bad margin, 2 a table too large, 3 no
+    ''' convergence within _maxPasses passes, 4 bad counts) leaves an error with its code, which
     ''' stops the run. The message numbers of this section (3, 6, 7, 74) are not in the files: they
     ''' are numbers no other section uses.
     ''' </summary>
@@ -25,11 +25,11 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
         ReportPrinter.Commit(_document)
         ReportPrinter.WriteCell(_messages(6), 0, _messages(7), 0, _document)
         ReportPrinter.SetPosition(_document, 0, 0)
-        For _rowIndex2 = 1 To _maxCount
-            ReportPrinter.WriteCell(_rowIndex2, 0, FormatHelpers.FormatNumber(_curvatures(_rowIndex2), StringTable2.GetText(804256)), _cellSpacing, _document)
+        For _rowIndex2 = 1 To _passesUsed
+            ReportPrinter.WriteCell(_rowIndex2, 0, FormatHelpers.FormatNumber(_passChanges(_rowIndex2), StringTable2.GetText(804256)), _cellSpacing, _document)
         Next _rowIndex2
         ReportPrinter.Commit(_document)
-        If _pivotIndex <> 0 Then _errorMessage = _messages(74) & CStr(_pivotIndex)
+        If _fitErrorCode <> 0 Then _errorMessage = _messages(74) & CStr(_fitErrorCode)
     End Sub
 
     ''' <summary>

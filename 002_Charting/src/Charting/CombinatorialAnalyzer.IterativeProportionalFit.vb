@@ -36,12 +36,12 @@ Namespace Charting
             _innerIndex = MaxWordLength * _lowIndex + MaxWordLength
             ReDim _indexValues(_innerIndex)
             ReDim _loadFactors(_highIndex)
-            ReDim _curvatures(_bottomIndex)
+            ReDim _passChanges(_maxPasses)
             ReDim _bandSizes(MaxWordLength)
             ReDim _selectorOrder(InputSize)
             ReDim _combinationSizes(InputSize)
-            _pivotIndex = 0
-            _maxCount = 0
+            _fitErrorCode = 0
+            _passesUsed = 0
             IterativeProportionalFit()
             ComputeDivergence()
 
@@ -70,8 +70,8 @@ Namespace Charting
         End Sub
 
         Private Sub IterativeProportionalFit()
-            If InputSize <= 0 Or _bottomIndex <= 0 Then
-                _pivotIndex = 4
+            If InputSize <= 0 Or _maxPasses <= 0 Then
+                _fitErrorCode = 4
                 Exit Sub
             End If
 
@@ -79,7 +79,7 @@ Namespace Charting
             _reserveCount = 1
             For _rowIndex2 = 1 To InputSize
                 If _levels(_rowIndex2) <= 0 Then
-                    _pivotIndex = 4
+                    _fitErrorCode = 4
                     Exit Sub
                 End If
                 _reserveCount = _reserveCount * _levels(_rowIndex2)
@@ -87,7 +87,7 @@ Namespace Charting
             ' The full table has the product of all factor levels as cells; for example, levels 2,
             ' 3 and 4 need 24 cells, which must not exceed _lowIndex.
             If _reserveCount > _lowIndex Then
-                _pivotIndex = 2
+                _fitErrorCode = 2
                 Exit Sub
             End If
 
@@ -95,7 +95,7 @@ Namespace Charting
             _loadMoment = 0
             For Column = 1 To _reserveCount
                 If _cellValues(Column) < 0 Or _baseValues2(Column) < 0 Then
-                    _pivotIndex = 4
+                    _fitErrorCode = 4
                     Exit Sub
                 End If
                 _loadScale += _cellValues(Column)
@@ -104,7 +104,7 @@ Namespace Charting
             ' A zero expected total would make the rescaling divide by zero, so it is reported as
             ' code 4.
             If _loadMoment = 0 Then
-                _pivotIndex = 4
+                _fitErrorCode = 4
                 Exit Sub
             End If
             ' Rescale expected counts so their total equals the observed total; for example,
@@ -129,11 +129,11 @@ Namespace Charting
                     _caseIndex = _matrixIndex(_rowIndex2, Column)
                     If _caseIndex = 0 Then Exit For
                     If Not (_caseIndex >= 0 And _caseIndex <= InputSize) Then
-                        _pivotIndex = 1
+                        _fitErrorCode = 1
                         Exit Sub
                     End If
                     If _combinationSizes(_caseIndex) <> 0 Then
-                        _pivotIndex = 1
+                        _fitErrorCode = 1
                         Exit Sub
                     End If
                     ' Marking each factor with -1 lets a factor repeated within one margin be
@@ -142,7 +142,7 @@ Namespace Charting
                     _reserveCount = _reserveCount * _levels(_caseIndex)
                 Next
                 If _reserveCount > _highIndex Then
-                    _pivotIndex = 2
+                    _fitErrorCode = 2
                     Exit Sub
                 End If
                 ' Margins are packed end to end in _indexValues; for example, sizes 6 and 8 start
@@ -154,7 +154,7 @@ Namespace Charting
             _levelCount = Column - 1
             ' The packed margins must fit in the _innerIndex + 1 slots sized in UpdateNotesPanel.
             If _dataOffset > _innerIndex + 1 Then
-                _pivotIndex = 2
+                _fitErrorCode = 2
                 Exit Sub
             End If
 
@@ -166,32 +166,32 @@ Namespace Charting
             Next
 
             AppHelpers.Tick()
-            For _caseIndex = 1 To _bottomIndex
-                _loadForce = 0
+            For _caseIndex = 1 To _maxPasses
+                _passChange = 0
                 For Column = 1 To _levelCount
                     For _rowIndex2 = 1 To InputSize
                         _selectorOrder(_rowIndex2) = _matrixIndex(_rowIndex2, Column)
                     Next
                     AccumulateTotals(InputSize, _baseValues2, _loadFactors, 1, _lowIndex, _highIndex, _levels, _selectorOrder)
-                    ComputeRatios(InputSize, _baseValues2, _loadFactors, _indexValues, _bandSizes(Column), _lowIndex, _highIndex, _innerIndex, _levels, _selectorOrder, _loadForce)
+                    ComputeRatios(InputSize, _baseValues2, _loadFactors, _indexValues, _bandSizes(Column), _lowIndex, _highIndex, _innerIndex, _levels, _selectorOrder, _passChange)
                 Next
-                _curvatures(_caseIndex) = _loadForce
-                ' Stops at the first pass whose total change falls below _drift and records that
-                ' pass number in _maxCount.
-                If _loadForce < _drift Then
-                    _maxCount = _caseIndex
+                _passChanges(_caseIndex) = _passChange
+                ' Stops at the first pass whose total change falls below _convergenceTolerance and records that
+                ' pass number in _passesUsed.
+                If _passChange < _convergenceTolerance Then
+                    _passesUsed = _caseIndex
                     Exit Sub
                 End If
             Next
 
             ' With one pass allowed, finishing it is not flagged as non-convergence.
-            If _bottomIndex <= 1 Then
-                _maxCount = 1
+            If _maxPasses <= 1 Then
+                _passesUsed = 1
                 Exit Sub
             End If
-            ' Code 3 means _bottomIndex passes ran without the change dropping below _drift.
-            _pivotIndex = 3
-            _maxCount = _bottomIndex
+            ' Code 3 means _maxPasses passes ran without the change dropping below _convergenceTolerance.
+            _fitErrorCode = 3
+            _passesUsed = _maxPasses
         End Sub
 
         Private Sub BuildTables()

@@ -38,7 +38,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
     Private _cycleCount As Integer
     Private _cellSpacing As Integer
     Private _excludeNonPositive As Double
-    Private _curvatures() As Double
+    Private _passChanges() As Double
     Private _productValue As Integer
     Private _cellWidths() As Integer
     Private _sizeTable() As Integer
@@ -71,7 +71,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
     Private _columnCursor As Integer
     Private _selectorIndex As Integer
     Private _selectorOrder() As Integer
-    Private _pivotIndex As Integer
+    Private _fitErrorCode As Integer
     Private _columnMap() As Integer
     Private _levelStep As Integer
     Private _levelOffset As Integer
@@ -103,8 +103,8 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
     Private _altFlags() As Integer
     Private _maxLetter As String
     Private _cursorLimit As Integer
-    Private _drift As Double
-    Private _bottomIndex As Integer
+    Private _convergenceTolerance As Double
+    Private _maxPasses As Integer
     Private _maxLevelCount As Integer
     Private _startIndex As Integer
     Private _columnCount As Integer
@@ -126,7 +126,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
     Private _levelCount As Integer
     Private MaxWordLength As Integer
     Private _shapeLimit As Integer
-    Private _maxCount As Integer
+    Private _passesUsed As Integer
     Private BlockIndex As Integer
     Private _lowIndex As Integer
     Private _highIndex As Integer
@@ -224,7 +224,7 @@ Partial Friend NotInheritable Class CombinatorialAnalyzer
     Private _valueItems() As ValueModule.ValueType
     Private _loadScale As Double
     Private _loadRatio As Double
-    Private _loadForce As Double
+    Private _passChange As Double
     Private _rawValues() As Object
     Private _loadMoment As Double
     Private _includeFlags() As Integer
