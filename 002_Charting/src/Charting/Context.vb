@@ -31,14 +31,14 @@ Partial Module Context
     End Structure
 
     ''' <summary>
-    ''' One locus of an individual: the allele it holds and whether it is missing. The
+    ''' One data row of an analysis: its group or whether it is missing. The
     ''' multivariate routines keep one per data row: its database row (obsIndex), its missing
     ''' count (n_missing_skip_row) and its robust weight. The group routines keep a row's group in
-    ''' AlleleIndex and the group it is classified into in Which2.
+    ''' GroupIndex and the group it is classified into in ClassifiedGroup.
     ''' </summary>
     Public Structure DataRecord
-        Public AlleleIndex As Integer
-        Public Which2 As Integer
+        Public GroupIndex As Integer
+        Public ClassifiedGroup As Integer
         Public MissingState As Integer
         Public obsIndex As Integer
         Public n_missing_skip_row As Integer

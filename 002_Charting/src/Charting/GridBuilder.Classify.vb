@@ -7,10 +7,10 @@ Partial Friend NotInheritable Class GridBuilder
         ComputeLikelihoods()
     End Sub
 
-    ''' <summary>Scores subject _subjectIndex and keeps the group it is classified into (_classifiedGroup) in Which2.</summary>
+    ''' <summary>Scores subject _subjectIndex and keeps the group it is classified into (_classifiedGroup) in ClassifiedGroup.</summary>
     Private Sub EvaluateRecord()
         StartVariables()
-        _subjects(_subjectIndex).Which2 = _classifiedGroup
+        _subjects(_subjectIndex).ClassifiedGroup = _classifiedGroup
     End Sub
 
     ''' <summary>The group (1 to MaxIndex) whose value (_groupInfo(1, g)) the row's target holds; 0 for none.</summary>

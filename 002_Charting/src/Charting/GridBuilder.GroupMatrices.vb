@@ -34,7 +34,7 @@ Partial Friend NotInheritable Class GridBuilder
                     _subjectCount = _subjectCount + 1
                     _subjects(_subjectCount).ObsIndex = PivotIndex
                     _subjects(_subjectCount).MissingState = _missingState
-                    _subjects(_subjectCount).AlleleIndex = _actualGroup
+                    _subjects(_subjectCount).GroupIndex = _actualGroup
                     If _missingState = 0 Then
                         Defaults(_actualGroup) = Defaults(_actualGroup) + 1
                         Defaults(0) = Defaults(0) + 1
@@ -92,7 +92,7 @@ Partial Friend NotInheritable Class GridBuilder
                 ExportHelpers.ApplyRowValues(_subjects(_subjectIndex).ObsIndex, _targetIndex, _arguments, _varValues, _missingState)
                 For _rowIndex = 1 To _columnTotal
                     _deviations(_rowIndex) = CDbl(_varValues(_factors(_rowIndex).Var.VarNo) - LookupTable(0, _rowIndex))
-                    _groupDeviations(_rowIndex) = CDbl(_varValues(_factors(_rowIndex).Var.VarNo) - LookupTable(_subjects(_subjectIndex).AlleleIndex, _rowIndex))
+                    _groupDeviations(_rowIndex) = CDbl(_varValues(_factors(_rowIndex).Var.VarNo) - LookupTable(_subjects(_subjectIndex).GroupIndex, _rowIndex))
                 Next _rowIndex
                 For _rowIndex = 1 To _columnTotal
                     _residual = _deviations(_rowIndex)
@@ -105,7 +105,7 @@ Partial Friend NotInheritable Class GridBuilder
                 Next _rowIndex
                 For InnerStep = 1 To _columnTotal
                     _rowAccumulator = _groupDeviations(InnerStep) * _groupDeviations(InnerStep)
-                    LookupB(_subjects(_subjectIndex).AlleleIndex, InnerStep) = LookupB(_subjects(_subjectIndex).AlleleIndex, InnerStep) + _rowAccumulator
+                    LookupB(_subjects(_subjectIndex).GroupIndex, InnerStep) = LookupB(_subjects(_subjectIndex).GroupIndex, InnerStep) + _rowAccumulator
                     ' Row 0 gets squared deviations from the grand mean. Group rows get them from
                     ' their own group mean.
                     LookupB(0, InnerStep) = LookupB(0, InnerStep) + _deviations(InnerStep) * _deviations(InnerStep)

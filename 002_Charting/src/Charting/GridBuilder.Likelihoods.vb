@@ -36,7 +36,7 @@ Namespace Charting
                 If Math.Abs(_subjects(_subjectIndex).MissingState) <> 1 Then
                     EvaluateRecord()
                     If _subjects(_subjectIndex).MissingState = 0 Then
-                        _actualGroup = _subjects(_subjectIndex).AlleleIndex
+                        _actualGroup = _subjects(_subjectIndex).GroupIndex
                         If Not (_actualGroup = 0) And _actualGroup <= MaxIndex Then
                             ' Row 0 and column 0 hold marginal totals, and ClassificationCounts(0, 0) holds the
                             ' grand total of tallied records.

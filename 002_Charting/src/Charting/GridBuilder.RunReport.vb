@@ -192,10 +192,10 @@ Partial Friend NotInheritable Class GridBuilder
 
             If Layout = 13 Then
                 PrintFlag = 1
-                ' In layout 13 a subject prints only when its group (AlleleIndex) differs from Which2 and is
+                ' In layout 13 a subject prints only when its group (GroupIndex) differs from ClassifiedGroup and is
                 ' positive. All other layouts print every subject.
-                If _subjects(_subjectIndex).AlleleIndex <> _subjects(_subjectIndex).Which2 Then
-                    If _subjects(_subjectIndex).AlleleIndex > 0 Then PrintFlag = 0
+                If _subjects(_subjectIndex).GroupIndex <> _subjects(_subjectIndex).ClassifiedGroup Then
+                    If _subjects(_subjectIndex).GroupIndex > 0 Then PrintFlag = 0
                 End If
             Else
                 PrintFlag = 0
@@ -223,9 +223,9 @@ Partial Friend NotInheritable Class GridBuilder
                         If _rowIndex = 1 Then
                             ReportPrinter.BuildSectionText(0, _subjects(_subjectIndex).obsIndex, 0, PageType)
                             ' Labels are cut to 9 characters.
-                            ReportPrinter.BuildSectionText(1, Left(ColumnLabels(_subjects(_subjectIndex).AlleleIndex), 9), 0, PageType)
+                            ReportPrinter.BuildSectionText(1, Left(ColumnLabels(_subjects(_subjectIndex).GroupIndex), 9), 0, PageType)
                             If Layout <= 14 Then
-                                ReportPrinter.BuildSectionText(1, Left(ColumnLabels(_subjects(_subjectIndex).Which2), 9), 0, PageType)
+                                ReportPrinter.BuildSectionText(1, Left(ColumnLabels(_subjects(_subjectIndex).ClassifiedGroup), 9), 0, PageType)
                             End If
                         Else
                             ' Continuation sections get blank leading cells so the values stay
