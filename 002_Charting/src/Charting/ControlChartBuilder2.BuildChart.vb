@@ -144,10 +144,10 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 		ReDim _bufferC(_sampleOffset)
 		' Running minima start at +1.7E+308 and maxima at -1.7E+308, so the first value seen
 		' replaces both.
-		_marginLeft = 1.7E+308
-		_marginBottom = -1.7E+308
-		_minSpec = _marginLeft
-		_maxSpec = _marginBottom
+		_rangePlotMin = 1.7E+308
+		_rangePlotMax = -1.7E+308
+		_meanPlotMin = _rangePlotMin
+		_meanPlotMax = _rangePlotMax
 		_zScore = 1.7E+308
 		_rawScore = -1.7E+308
 		For _chartIndex = 1 To _pointCount2
@@ -299,8 +299,8 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 						
 					End If
 					
-					Call MathHelper.UpdateMinMax(_points(_currentRow).Range, _marginLeft, _marginBottom)
-					Call MathHelper.UpdateMinMax(_points(_currentRow).xbar, _minSpec, _maxSpec)
+					Call MathHelper.UpdateMinMax(_points(_currentRow).Range, _rangePlotMin, _rangePlotMax)
+					Call MathHelper.UpdateMinMax(_points(_currentRow).xbar, _meanPlotMin, _meanPlotMax)
 					
 					If (_rowCount > (0) And _chartIndex > 0) Then
 						If (_rowCount < _barParams.mincount(_chartIndex)) Then _barParams.mincount(_chartIndex) = _rowCount
@@ -502,8 +502,8 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 
                             End If
 
-                            Call MathHelper.UpdateMinMax(_points(_currentRow).Range, _marginLeft, _marginBottom)
-                            Call MathHelper.UpdateMinMax(_points(_currentRow).xbar, _minSpec, _maxSpec)
+                            Call MathHelper.UpdateMinMax(_points(_currentRow).Range, _rangePlotMin, _rangePlotMax)
+                            Call MathHelper.UpdateMinMax(_points(_currentRow).xbar, _meanPlotMin, _meanPlotMax)
 
                             If (_rowCount > (0) And _chartIndex > 0) Then
                                 If (_rowCount < _barParams.mincount(_chartIndex)) Then _barParams.mincount(_chartIndex) = _rowCount
@@ -656,7 +656,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 						_spinCount = _spinCount + 1
 						_points(_currentRow).Range = System.Math.Abs(_minY - _trendValue)
 						
-						Call MathHelper.UpdateMinMax(_points(_currentRow).Range, _marginLeft, _marginBottom)
+						Call MathHelper.UpdateMinMax(_points(_currentRow).Range, _rangePlotMin, _rangePlotMax)
 						
 						_baselineY = _baselineY + _points(_currentRow).Range
 					Else

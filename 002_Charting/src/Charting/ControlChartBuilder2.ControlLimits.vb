@@ -17,8 +17,8 @@ Namespace Charting
                     _residual = _meanValue * _sampleSizes(_chartIndex, _columnIndex)
                     _correlation = _meanAverage * _sampleSizes(_chartIndex, _columnIndex)
                     _intercept = MathHelper.ScaleValue(_residual, _correlation)
-                    _sigmaLimit = _marginLeft
-                    _fillOpacity = _marginBottom
+                    _spreadAxisMin = _rangePlotMin
+                    _spreadAxisMax = _rangePlotMax
                 Else
                     _previousCenter = _barWidth
                     _firstSample = _barParams.FirstMeanConstant
@@ -30,61 +30,61 @@ Namespace Charting
                     _residual = _firstSample * _sampleSizes(_chartIndex, _columnIndex)
                     _correlation = _secondSample * _sampleSizes(_chartIndex, _columnIndex)
                     _intercept = MathHelper.ScaleValue(_residual, _correlation)
-                    _sigmaLimit = _chiSquare
-                    _fillOpacity = _pValue
+                    _spreadAxisMin = _sdPlotMin
+                    _spreadAxisMax = _sdPlotMax
                 End If
                 _barParams.rcenter(_chartIndex) = _centerLine
                 _barParams.rsigma(_chartIndex) = _intercept
                 ' With PrimaryMult zero no limits are written for the segment, so whatever the
                 ' rbar and sbar arrays already hold for it stays.
                 If _barParams.PrimaryMult <> 0 Then
-                    _kappa = _centerLine + _barParams.PrimaryMult * _residual
-                    _gain = _centerLine - _barParams.PrimaryMult * _residual
+                    _limitUpper = _centerLine + _barParams.PrimaryMult * _residual
+                    _limitLower = _centerLine - _barParams.PrimaryMult * _residual
                     If _barParams.RangeChart = 0 Then
-                        ' Across all segments, _marginBottom and _marginLeft keep the highest
-                        ' upper and lowest lower limit for RangeChart 0. _pValue and _chiSquare do
+                        ' Across all segments, _rangePlotMax and _rangePlotMin keep the highest
+                        ' upper and lowest lower limit for RangeChart 0. _sdPlotMax and _sdPlotMin do
                         ' the same for the other kind. All four must be seeded before the loop.
-                        If _marginBottom < _kappa Then
-                            _marginBottom = _kappa
+                        If _rangePlotMax < _limitUpper Then
+                            _rangePlotMax = _limitUpper
                         End If
-                        If _marginLeft > _gain Then
-                            _marginLeft = _gain
+                        If _rangePlotMin > _limitLower Then
+                            _rangePlotMin = _limitLower
                         End If
-                        _barParams.rbarLow(_chartIndex) = _gain
-                        _barParams.rbarUp(_chartIndex) = _kappa
+                        _barParams.rbarLow(_chartIndex) = _limitLower
+                        _barParams.rbarUp(_chartIndex) = _limitUpper
                         _barParams.sbarLow(_chartIndex) = 0
                         _barParams.sbarUp(_chartIndex) = 0
                     Else
-                        If _pValue < _kappa Then
-                            _pValue = _kappa
+                        If _sdPlotMax < _limitUpper Then
+                            _sdPlotMax = _limitUpper
                         End If
-                        If _chiSquare > _gain Then
-                            _chiSquare = _gain
+                        If _sdPlotMin > _limitLower Then
+                            _sdPlotMin = _limitLower
                         End If
                         _barParams.rbarLow(_chartIndex) = 0
                         _barParams.rbarUp(_chartIndex) = 0
-                        _barParams.sbarLow(_chartIndex) = _gain
-                        _barParams.sbarUp(_chartIndex) = _kappa
+                        _barParams.sbarLow(_chartIndex) = _limitLower
+                        _barParams.sbarUp(_chartIndex) = _limitUpper
                     End If
                 End If
                 AppHelpers.Tick()
                 ' Secondary limits only widen the running extent. They are not stored per segment.
                 If _barParams.SecondaryFlag <> 0 Then
-                    _kappa = _centerLine + _barParams.SecondaryMult * _intercept
-                    _gain = _centerLine - _barParams.SecondaryMult * _intercept
+                    _limitUpper = _centerLine + _barParams.SecondaryMult * _intercept
+                    _limitLower = _centerLine - _barParams.SecondaryMult * _intercept
                     If _barParams.RangeChart = 0 Then
-                        If _marginBottom < _kappa Then
-                            _marginBottom = _kappa
+                        If _rangePlotMax < _limitUpper Then
+                            _rangePlotMax = _limitUpper
                         End If
-                        If _marginLeft > _gain Then
-                            _marginLeft = _gain
+                        If _rangePlotMin > _limitLower Then
+                            _rangePlotMin = _limitLower
                         End If
                     Else
-                        If _pValue < _kappa Then
-                            _pValue = _kappa
+                        If _sdPlotMax < _limitUpper Then
+                            _sdPlotMax = _limitUpper
                         End If
-                        If _chiSquare > _gain Then
-                            _chiSquare = _gain
+                        If _sdPlotMin > _limitLower Then
+                            _sdPlotMin = _limitLower
                         End If
                     End If
                 End If
@@ -98,10 +98,10 @@ Namespace Charting
                 ' The upper spec widens the range only when its flag is -1 (True). The lower spec
                 ' accepts any nonzero flag.
                 If _barParams.UpperSpecFlag = -1 Then
-                    MathHelper.ExpandRange(_barParams.UpperSpec, _minSpec, _maxSpec)
+                    MathHelper.ExpandRange(_barParams.UpperSpec, _meanPlotMin, _meanPlotMax)
                 End If
                 If _barParams.LowerSpecFlag <> 0 Then
-                    MathHelper.ExpandRange(_barParams.LowerSpec, _minSpec, _maxSpec)
+                    MathHelper.ExpandRange(_barParams.LowerSpec, _meanPlotMin, _meanPlotMax)
                 End If
             End If
             _sqrtMaxCount = Math.Sqrt(_barParams.MaxCount)
@@ -125,11 +125,11 @@ Namespace Charting
                     ' 2, multiplier 3, MaxCount 4 and mincount 1 give stored limits of ±3 but an
                     ' extent of ±6.
                     _halfWidth = _barParams.PrimaryMult * _sampleSizes(_chartIndex, _columnIndex) / Math.Sqrt(_barParams.mincount(_chartIndex))
-                    If _maxSpec < _centerLine + _halfWidth Then
-                        _maxSpec = _centerLine + _halfWidth
+                    If _meanPlotMax < _centerLine + _halfWidth Then
+                        _meanPlotMax = _centerLine + _halfWidth
                     End If
-                    If _minSpec > _centerLine - _halfWidth Then
-                        _minSpec = _centerLine - _halfWidth
+                    If _meanPlotMin > _centerLine - _halfWidth Then
+                        _meanPlotMin = _centerLine - _halfWidth
                     End If
                 End If
                 ' As with the primary band, the extent uses mincount for the segment while the
@@ -138,11 +138,11 @@ Namespace Charting
                     _fStat = _centerLine + _barParams.SecondaryMult * _barParams.XSigma(_chartIndex)
                     _secondLowerBand = _centerLine - _barParams.SecondaryMult * _barParams.XSigma(_chartIndex)
                     _halfWidth = _barParams.SecondaryMult * _sampleSizes(_chartIndex, _columnIndex) / Math.Sqrt(_barParams.mincount(_chartIndex))
-                    If _maxSpec < _centerLine + _halfWidth Then
-                        _maxSpec = _centerLine + _halfWidth
+                    If _meanPlotMax < _centerLine + _halfWidth Then
+                        _meanPlotMax = _centerLine + _halfWidth
                     End If
-                    If _minSpec > _centerLine - _halfWidth Then
-                        _minSpec = _centerLine - _halfWidth
+                    If _meanPlotMin > _centerLine - _halfWidth Then
+                        _meanPlotMin = _centerLine - _halfWidth
                     End If
                 End If
                 ControlChartHelpers.ComputeRegressionLine(_chartIndex, _barParams.obscount, _barParams.ChartType, _barParams.RangeChart, _points, _barParams.axbar(_chartIndex), _barParams.bxbar(_chartIndex), _panelForm)

@@ -203,12 +203,12 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 	Private _pivotOrder() As Integer
 	Private _scaleMin As Double
 	Private _scaleMax As Double
-	Private _gain As Double
+	Private _limitLower As Double
 	Private _binCounts() As Integer
 	Private _offsetZ As Double
 	Private _sigma As Double
 	Private _mu As Double
-	Private _kappa As Double
+	Private _limitUpper As Double
 	Private _barParams As ChartDataModule.QCXbarParmsType
 	Private _columnCount As Integer
 	Private _isFirstRow As Boolean
@@ -220,8 +220,8 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 	Private _flags() As Boolean
 	Private _spinCount As Integer
 	Private _marginTop As Double
-	Private _marginBottom As Double
-	Private _marginLeft As Double
+	Private _rangePlotMax As Double
+	Private _rangePlotMin As Double
 	Private _decimalPlaces As Integer
 	Private _gridValues() As Double
 	Private _centerFactors(,) As Double
@@ -249,8 +249,8 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 	Private _rulerSpacing As Double
 	Private _xCoords() As Double
 	Private _altCenterTable(,) As Double
-	Private _pValue As Double
-	Private _chiSquare As Double
+	Private _sdPlotMax As Double
+	Private _sdPlotMin As Double
 	Private _normalMatrix(,) As Double
 	Private _dfValue As Double
 	Private _projection(,) As Double
@@ -308,8 +308,8 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 	Private _axisMax As Double
 	Private _pointSpacing As Double
 	Private _lineOffset As Double
-	Private _maxSpec As Double
-	Private _minSpec As Double
+	Private _meanPlotMax As Double
+	Private _meanPlotMin As Double
 	Private _matrixC(,) As Double
 	Private _centerTable(,) As Double
 	Private _matrixE(,) As Double
@@ -330,8 +330,8 @@ Partial Friend NotInheritable Class ControlChartBuilder2
 	Private _line1bText As String
 	Private _rotationAngle As Double
 	Private _extraValues() As Object
-	Private _fillOpacity As Double
-	Private _sigmaLimit As Double
+	Private _spreadAxisMax As Double
+	Private _spreadAxisMin As Double
 	Private _gradient() As Double
 	Private _intercepts() As Double
 	Private _bandWidth As Double
