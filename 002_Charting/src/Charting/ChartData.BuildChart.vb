@@ -110,12 +110,12 @@ Partial Friend NotInheritable Class ChartData
         _sampleWeights = New Double(_minCount) {}
         ' These pairs hold the smallest and largest subgroup range, mean and deviation, seeded the
         ' same way.
-        _minLower = 1.7E+308
-        _maxUpper = -1.7E+308
-        _minLowerSpec = _minLower
-        _cvValue = _maxUpper
-        _xOffset = 1.7E+308
-        _yOffset = -1.7E+308
+        _rangePlotMin = 1.7E+308
+        _rangePlotMax = -1.7E+308
+        _meanPlotMin = _rangePlotMin
+        _meanPlotMax = _rangePlotMax
+        _sdMin = 1.7E+308
+        _sdMax = -1.7E+308
         Dim currentSegment, obsIndex, lastRow, rowIndex As Integer
         ' Each segment's smallest subgroup size starts at the full width and only goes down as
         ' subgroups arrive.
@@ -123,10 +123,10 @@ Partial Friend NotInheritable Class ChartData
             _parameters.mincount(_chartIndex2) = _parameters.NumVars
         Next
         _parameters.MaxCount = 0
-        ' _averageSigma tracks the smallest and _averageRange the largest individual value. Each
+        ' _valueMin tracks the smallest and _valueMax the largest individual value. Each
         ' starts at the opposite extreme so the first value replaces it.
-        _averageRange = -1.7E+308
-        _averageSigma = 1.7E+308
+        _valueMax = -1.7E+308
+        _valueMin = 1.7E+308
         RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(34))
         If _parameters.InputType = 0 Then
             _rawValues = New Object(_parameters.SubgroupSize) {}
@@ -195,8 +195,8 @@ Partial Friend NotInheritable Class ChartData
                     End If
                     _lastIndex = 0
                     _maxValue = 0.0R
-                    _fStatistic = 1.7E+308
-                    _chiSquare = -1.7E+308
+                    _subgroupMin = 1.7E+308
+                    _subgroupMax = -1.7E+308
                     With _subgroups(_pointIndex)
                         ' RawData grows to the full width, is filled from index 1 with present
                         ' values only, and is then trimmed to the number of present values.
@@ -204,13 +204,13 @@ Partial Friend NotInheritable Class ChartData
                     End With
                     For _columnCount = 1 To _parameters.NumVars
                         If Not _flags(_columnCount) Then
-                            _meanOffset = CDbl(_rawValues(_columnCount))
-                            _binEdges(_columnCount) = _meanOffset
-                            MathHelper.UpdateMinMax(_meanOffset, _averageSigma, _averageRange)
-                            MathHelper.UpdateMinMax(_meanOffset, _fStatistic, _chiSquare)
+                            _cellValue = CDbl(_rawValues(_columnCount))
+                            _binEdges(_columnCount) = _cellValue
+                            MathHelper.UpdateMinMax(_cellValue, _valueMin, _valueMax)
+                            MathHelper.UpdateMinMax(_cellValue, _subgroupMin, _subgroupMax)
                             _maxValue += _binEdges(_columnCount)
                             _lastIndex += 1
-                            _subgroups(_pointIndex).RawData(_lastIndex) = _meanOffset
+                            _subgroups(_pointIndex).RawData(_lastIndex) = _cellValue
                         End If
                     Next
                     _subgroups(_pointIndex).NumRawData = _lastIndex
@@ -220,7 +220,7 @@ Partial Friend NotInheritable Class ChartData
                     End With
                     ' The range is the subgroup maximum minus its minimum. Example: 4.1, 3.9 and
                     ' 4.4 give 0.5.
-                    _subgroups(_pointIndex).Range = _chiSquare - _fStatistic
+                    _subgroups(_pointIndex).Range = _subgroupMax - _subgroupMin
                     ' Only rows inside a calculation range feed the per-segment totals: subgroup
                     ' count, value count, sum of values and sum of ranges.
                     If _chartIndex2 > 0 Then
@@ -248,8 +248,8 @@ Partial Friend NotInheritable Class ChartData
                         _subgroups(_pointIndex).ErLimits.Upper = -1.7E+308
                         _subgroups(_pointIndex).ErLimits.Lower = -1.7E+308
                     End If
-                    MathHelper.UpdateMinMax(_subgroups(_pointIndex).Range, _minLower, _maxUpper)
-                    MathHelper.UpdateMinMax(_subgroups(_pointIndex).xbar, _minLowerSpec, _cvValue)
+                    MathHelper.UpdateMinMax(_subgroups(_pointIndex).Range, _rangePlotMin, _rangePlotMax)
+                    MathHelper.UpdateMinMax(_subgroups(_pointIndex).xbar, _meanPlotMin, _meanPlotMax)
                     If _lastIndex > 0 And _chartIndex2 > 0 Then
                         If _lastIndex < _parameters.mincount(_chartIndex2) Then
                             _parameters.mincount(_chartIndex2) = _lastIndex
@@ -306,7 +306,7 @@ Partial Friend NotInheritable Class ChartData
                                 ' degrees of freedom.
                                 _startValues(_chartIndex2) += .StandardDeviation * .StandardDeviation * (_lastIndex - 1)
                                 _endValues(_chartIndex2) += _lastIndex - 1
-                                MathHelper.UpdateMinMax(.StandardDeviation, _xOffset, _yOffset)
+                                MathHelper.UpdateMinMax(.StandardDeviation, _sdMin, _sdMax)
                                 If _chartIndex2 > 0 Then
                                     _stdDevs(_chartIndex2) += .StandardDeviation
                                 End If
@@ -391,20 +391,20 @@ Partial Friend NotInheritable Class ChartData
                             End If
                             _lastIndex = 0
                             _maxValue = 0.0R
-                            _fStatistic = 1.7E+308
-                            _chiSquare = -1.7E+308
+                            _subgroupMin = 1.7E+308
+                            _subgroupMax = -1.7E+308
                             With _subgroups(_pointIndex)
                                 ReDim Preserve .RawData(_parameters.NumVars)
                             End With
                             For _columnCount = 1 To _parameters.NumVars
                                 If Not _valueEntries(_columnCount).IsMissing Then
-                                    _meanOffset = CDbl(_rawValues(_valueEntries(_columnCount).VarNo))
-                                    _binEdges(_columnCount) = _meanOffset
-                                    MathHelper.UpdateMinMax(_meanOffset, _averageSigma, _averageRange)
-                                    MathHelper.UpdateMinMax(_meanOffset, _fStatistic, _chiSquare)
+                                    _cellValue = CDbl(_rawValues(_valueEntries(_columnCount).VarNo))
+                                    _binEdges(_columnCount) = _cellValue
+                                    MathHelper.UpdateMinMax(_cellValue, _valueMin, _valueMax)
+                                    MathHelper.UpdateMinMax(_cellValue, _subgroupMin, _subgroupMax)
                                     _maxValue += _binEdges(_columnCount)
                                     _lastIndex += 1
-                                    _subgroups(_pointIndex).RawData(_lastIndex) = _meanOffset
+                                    _subgroups(_pointIndex).RawData(_lastIndex) = _cellValue
                                 End If
                             Next
                             _subgroups(_pointIndex).NumRawData = _lastIndex
@@ -412,7 +412,7 @@ Partial Friend NotInheritable Class ChartData
                             With _subgroups(_pointIndex)
                                 ReDim Preserve .RawData(_lastIndex)
                             End With
-                            _subgroups(_pointIndex).Range = _chiSquare - _fStatistic
+                            _subgroups(_pointIndex).Range = _subgroupMax - _subgroupMin
                             If _chartIndex2 > 0 Then
                                 _parameters.Count(_chartIndex2) += 1
                                 _countsPerGroup(_chartIndex2) += _lastIndex
@@ -438,8 +438,8 @@ Partial Friend NotInheritable Class ChartData
                                 _subgroups(_pointIndex).ErLimits.Upper = -1.7E+308
                                 _subgroups(_pointIndex).ErLimits.Lower = -1.7E+308
                             End If
-                            MathHelper.UpdateMinMax(_subgroups(_pointIndex).Range, _minLower, _maxUpper)
-                            MathHelper.UpdateMinMax(_subgroups(_pointIndex).xbar, _minLowerSpec, _cvValue)
+                            MathHelper.UpdateMinMax(_subgroups(_pointIndex).Range, _rangePlotMin, _rangePlotMax)
+                            MathHelper.UpdateMinMax(_subgroups(_pointIndex).xbar, _meanPlotMin, _meanPlotMax)
                             If _lastIndex > 0 And _chartIndex2 > 0 Then
                                 If _lastIndex < _parameters.mincount(_chartIndex2) Then
                                     _parameters.mincount(_chartIndex2) = _lastIndex
@@ -483,7 +483,7 @@ Partial Friend NotInheritable Class ChartData
                                         .StandardDeviation = System.Math.Sqrt(.StandardDeviation / (_lastIndex - 1))
                                         _startValues(_chartIndex2) += .StandardDeviation * .StandardDeviation * (_lastIndex - 1)
                                         _endValues(_chartIndex2) += _lastIndex - 1
-                                        MathHelper.UpdateMinMax(.StandardDeviation, _xOffset, _yOffset)
+                                        MathHelper.UpdateMinMax(.StandardDeviation, _sdMin, _sdMax)
                                         If _chartIndex2 > 0 Then
                                             _stdDevs(_chartIndex2) += .StandardDeviation
                                         End If
@@ -591,7 +591,7 @@ Partial Friend NotInheritable Class ChartData
                         With _subgroups(_pointIndex)
                             .Range = System.Math.Abs(_sigmaEstimate - _avgDeviation)
                         End With
-                        MathHelper.UpdateMinMax(_subgroups(_pointIndex).Range, _minLower, _maxUpper)
+                        MathHelper.UpdateMinMax(_subgroups(_pointIndex).Range, _rangePlotMin, _rangePlotMax)
                         _threshold += _subgroups(_pointIndex).Range
                     Else
                         _subgroups(_pointIndex).Range = -1.7E+308

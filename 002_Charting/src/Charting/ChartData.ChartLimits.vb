@@ -29,8 +29,8 @@ Partial Friend NotInheritable Class ChartData
                 _sampleMedian = _lowerBound * _crossTabulation(_chartIndex2, _chartType)
                 _ppkValue = MathHelper.ScaleValue(_ppValue, _sampleMedian)
 
-                _epsilonValue = _minLower
-                _deltaValue = _maxUpper
+                _epsilonValue = _rangePlotMin
+                _deltaValue = _rangePlotMax
             Else
 
                 _previousCenter = _lastCenter
@@ -65,8 +65,8 @@ Partial Friend NotInheritable Class ChartData
                 If _parameters.RangeChart = 0 Then
                     ' Extents only ever widen across segments and are not reset in this method, so
                     ' they must be seeded before the loop.
-                    If _maxUpper < _rawMax Then _maxUpper = _rawMax
-                    If _minLower > _biasValue Then _minLower = _biasValue
+                    If _rangePlotMax < _rawMax Then _rangePlotMax = _rawMax
+                    If _rangePlotMin > _biasValue Then _rangePlotMin = _biasValue
 
                     _parameters.rbarLow(_chartIndex2) = _biasValue
                     _parameters.rbarUp(_chartIndex2) = _rawMax
@@ -98,8 +98,8 @@ Partial Friend NotInheritable Class ChartData
                 _rawMax = _center + _parameters.SecondaryMult * _ppkValue
                 _biasValue = _center - _parameters.SecondaryMult * _ppkValue
                 If _parameters.RangeChart = 0 Then
-                    If _maxUpper < _rawMax Then _maxUpper = _rawMax
-                    If _minLower > _biasValue Then _minLower = _biasValue
+                    If _rangePlotMax < _rawMax Then _rangePlotMax = _rawMax
+                    If _rangePlotMin > _biasValue Then _rangePlotMin = _biasValue
                 Else
                     If _cpkLower < _rawMax Then _cpkLower = _rawMax
                     If _cpkUpper > _biasValue Then _cpkUpper = _biasValue
@@ -115,7 +115,7 @@ Partial Friend NotInheritable Class ChartData
     End Sub
 
     ''' <summary>
-    ''' Computes X-bar center, sigma and limits per segment and widens _cvValue and _minLowerSpec as
+    ''' Computes X-bar center, sigma and limits per segment and widens _meanPlotMax and _meanPlotMin as
     ''' the plotting extents.
     ''' </summary>
     Private Sub ComputeXbarLimits()
@@ -126,8 +126,8 @@ Partial Friend NotInheritable Class ChartData
             ' Spec values go through ExpandRange with the same extent variables before any limits
             ' are applied. UpperSpecFlag must be exactly -1, while LowerSpecFlag accepts any
             ' non-zero value.
-            If _parameters.UpperSpecFlag = (-1) Then MathHelper.ExpandRange(_parameters.UpperSpec, _minLowerSpec, _cvValue)
-            If _parameters.LowerSpecFlag <> 0 Then MathHelper.ExpandRange(_parameters.LowerSpec, _minLowerSpec, _cvValue)
+            If _parameters.UpperSpecFlag = (-1) Then MathHelper.ExpandRange(_parameters.UpperSpec, _meanPlotMin, _meanPlotMax)
+            If _parameters.LowerSpecFlag <> 0 Then MathHelper.ExpandRange(_parameters.LowerSpec, _meanPlotMin, _meanPlotMax)
         End If
 
         '
@@ -163,8 +163,8 @@ Partial Friend NotInheritable Class ChartData
                 ' sigma 2, multiplier 3, MaxCount 4 and mincount 1 give stored limits of ±3 but
                 ' extents of ±6.
                 _midpoint = _parameters.PrimaryMult * _crossTabulation(_chartIndex2, _chartType) / Sqrt(_parameters.mincount(_chartIndex2))
-                If _cvValue < _center + _midpoint Then _cvValue = _center + _midpoint
-                If _minLowerSpec > _center - _midpoint Then _minLowerSpec = _center - _midpoint
+                If _meanPlotMax < _center + _midpoint Then _meanPlotMax = _center + _midpoint
+                If _meanPlotMin > _center - _midpoint Then _meanPlotMin = _center - _midpoint
             End If
             '
             '   Second set of limits
@@ -174,8 +174,8 @@ Partial Friend NotInheritable Class ChartData
                 _lowerSecondary = _center - _parameters.SecondaryMult * _parameters.XSigma(_chartIndex2)
                 _midpoint = _parameters.SecondaryMult * _crossTabulation(_chartIndex2, _chartType) / Sqrt(_parameters.mincount(_chartIndex2))
 
-                If _cvValue < _center + _midpoint Then _cvValue = _center + _midpoint
-                If _minLowerSpec > _center - _midpoint Then _minLowerSpec = _center - _midpoint
+                If _meanPlotMax < _center + _midpoint Then _meanPlotMax = _center + _midpoint
+                If _meanPlotMin > _center - _midpoint Then _meanPlotMin = _center - _midpoint
             End If
 
             ' 

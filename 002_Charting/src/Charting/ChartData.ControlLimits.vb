@@ -118,10 +118,10 @@ Partial Friend NotInheritable Class ChartData
 
         ' Both pairs are reset on every call. The first pair gathers the x-bar limits and the
         ' second pair gathers the range or sigma limits.
-        _lowestLimit = -1.7E+308
-        _highestLimit = -_lowestLimit
-        _clampMin = -1.7E+308
-        _clampMax = -_clampMin
+        _xLimitsMax = -1.7E+308
+        _xLimitsMin = -_xLimitsMax
+        _rLimitsMax = -1.7E+308
+        _rLimitsMin = -_rLimitsMax
 
         For _pointIndex = 1 To _parameters.obscount
             If _pointIndex Mod 1000 = 0 Then
@@ -152,16 +152,16 @@ Partial Friend NotInheritable Class ChartData
                     _limitWidth = _parameters.PrimaryMult * _ellipseSize
                     _subgroups(_pointIndex).XPriLimits.Upper = _parameters.Mean(_chartIndex2) + _limitWidth
                     _subgroups(_pointIndex).XPriLimits.Lower = _parameters.Mean(_chartIndex2) - _limitWidth
-                    MathHelper.UpdateMinMax(_subgroups(_pointIndex).XPriLimits.Upper, _highestLimit, _lowestLimit)
-                    MathHelper.UpdateMinMax(_subgroups(_pointIndex).XPriLimits.Lower, _highestLimit, _lowestLimit)
+                    MathHelper.UpdateMinMax(_subgroups(_pointIndex).XPriLimits.Upper, _xLimitsMin, _xLimitsMax)
+                    MathHelper.UpdateMinMax(_subgroups(_pointIndex).XPriLimits.Lower, _xLimitsMin, _xLimitsMax)
                 End If
                 If _parameters.SecondaryFlag = 1 Then
                     'Calculate the secondary limits
                     _limitWidth = _parameters.SecondaryMult * _ellipseSize
                     _subgroups(_pointIndex).XSecLimits.Upper = _parameters.Mean(_chartIndex2) + _limitWidth
                     _subgroups(_pointIndex).XSecLimits.Lower = _parameters.Mean(_chartIndex2) - _limitWidth
-                    MathHelper.UpdateMinMax(_subgroups(_pointIndex).XSecLimits.Upper, _highestLimit, _lowestLimit)
-                    MathHelper.UpdateMinMax(_subgroups(_pointIndex).XSecLimits.Lower, _highestLimit, _lowestLimit)
+                    MathHelper.UpdateMinMax(_subgroups(_pointIndex).XSecLimits.Upper, _xLimitsMin, _xLimitsMax)
+                    MathHelper.UpdateMinMax(_subgroups(_pointIndex).XSecLimits.Lower, _xLimitsMin, _xLimitsMax)
                 End If
                 'Adjust the Rbar chart parameters as implied by d3mc.
                 If _parameters.RangeChart = 0 Then
@@ -194,8 +194,8 @@ Partial Friend NotInheritable Class ChartData
                     Else
                         _subgroups(_pointIndex).Rprilimits.Lower = _parameters.Mean(_chartIndex2) - _limitWidth
                     End If
-                    MathHelper.UpdateMinMax(_subgroups(_pointIndex).Rprilimits.Upper, _clampMax, _clampMin)
-                    MathHelper.UpdateMinMax(_subgroups(_pointIndex).Rprilimits.Lower, _clampMax, _clampMin)
+                    MathHelper.UpdateMinMax(_subgroups(_pointIndex).Rprilimits.Upper, _rLimitsMin, _rLimitsMax)
+                    MathHelper.UpdateMinMax(_subgroups(_pointIndex).Rprilimits.Lower, _rLimitsMin, _rLimitsMax)
                 End If
                 If _parameters.SecondaryFlag = 1 Then
                     _limitWidth = _parameters.SecondaryMult * _ellipseSize
@@ -205,8 +205,8 @@ Partial Friend NotInheritable Class ChartData
                     Else
                         _subgroups(_pointIndex).RSecLimits.Lower = _parameters.Mean(_chartIndex2) - _limitWidth
                     End If
-                    MathHelper.UpdateMinMax(_subgroups(_pointIndex).RSecLimits.Upper, _clampMax, _clampMin)
-                    MathHelper.UpdateMinMax(_subgroups(_pointIndex).RSecLimits.Lower, _clampMax, _clampMin)
+                    MathHelper.UpdateMinMax(_subgroups(_pointIndex).RSecLimits.Upper, _rLimitsMin, _rLimitsMax)
+                    MathHelper.UpdateMinMax(_subgroups(_pointIndex).RSecLimits.Lower, _rLimitsMin, _rLimitsMax)
                 End If
             End If
         Next

@@ -63,8 +63,8 @@ Partial Friend NotInheritable Class ChartData
     Dim _d3Constant As Double
     Dim _lowerBound As Double
     Dim _centerLine As Double
-    Dim _averageRange As Double
-    Dim _averageSigma As Double
+    Dim _valueMax As Double
+    Dim _valueMin As Double
     Dim _subgroupSize As Integer
     Dim _sampleTotal As Integer
     Dim _groupIndices() As Integer
@@ -231,8 +231,8 @@ Partial Friend NotInheritable Class ChartData
     Dim _flags() As Boolean
     Dim _lineCount As Integer
     Dim _meanSpread As Double
-    Dim _maxUpper As Double
-    Dim _minLower As Double
+    Dim _rangePlotMax As Double
+    Dim _rangePlotMin As Double
     Dim _digitCount As Integer
     Dim _columnWidths() As Double
     ''' <summary>
@@ -244,8 +244,8 @@ Partial Friend NotInheritable Class ChartData
     Dim _matrixB(,) As Double
     Dim _roundingFactor As Double
     Dim _matrixC(,) As Double
-    Dim _clampMin As Double
-    Dim _clampMax As Double
+    Dim _rLimitsMax As Double
+    Dim _rLimitsMin As Double
     Dim _colorCount As Integer
     Dim _baselineValue As Double
     Dim _levelCount As Integer
@@ -266,8 +266,8 @@ Partial Friend NotInheritable Class ChartData
     Dim _correlationMatrix(,) As Double
     Dim _tickWidth As Double
     Dim _residualMatrix(,) As Double
-    Dim _yOffset As Double
-    Dim _xOffset As Double
+    Dim _sdMax As Double
+    Dim _sdMin As Double
     Dim _lowerSecondary As Double
     Dim _intercept As Double
     Dim _pointSize As Integer
@@ -316,12 +316,12 @@ Partial Friend NotInheritable Class ChartData
     Dim _defaultValues() As ValueModule.ValueType
     Dim _labelTexts() As String
     Dim _sectionNames() As String
-    Dim _meanOffset As Double
+    Dim _cellValue As Double
     Dim _stdScale As Double
     Dim _minValue As Double
     Dim _maxValue As Double
-    Dim _cvValue As Double
-    Dim _minLowerSpec As Double
+    Dim _meanPlotMax As Double
+    Dim _meanPlotMin As Double
     Dim _coefficientMatrix(,) As Double
     Dim _centerMatrix(,) As Double
     Dim _transformMatrix(,) As Double
@@ -330,10 +330,10 @@ Partial Friend NotInheritable Class ChartData
     Dim _midpoint As Double
     Dim _metaValues() As Object
     Dim _fieldCount As Integer
-    Dim _lowestLimit As Double
-    Dim _highestLimit As Double
-    Dim _chiSquare As Double
-    Dim _fStatistic As Double
+    Dim _xLimitsMax As Double
+    Dim _xLimitsMin As Double
+    Dim _subgroupMax As Double
+    Dim _subgroupMin As Double
     Dim _rawValues() As Object
     Dim _histogramEdges() As Double
     Dim _binEdges() As Double
