@@ -130,8 +130,8 @@ Namespace Charting
 
             LowerSpecEnvelope = LowerEnvelope
             UpperSpecEnvelope = UpperEnvelope
-            _lowerSpec = 1.7E+308
-            _upperSpec = -1.7E+308
+            _sdMin = 1.7E+308
+            _sdMax = -1.7E+308
 
             ' mincount starts at the largest possible count and is lowered to the smallest
             ' non-empty subgroup seen in each segment.
@@ -142,8 +142,8 @@ Namespace Charting
             ' MaxCount stays 0 when no row contributes a value, which triggers the no-data exit
             ' below.
             _parameters.MaxCount = 0
-            _boxWidth = -1.7E+308
-            _boxHeight = 1.7E+308
+            _valueMax = -1.7E+308
+            _valueMin = 1.7E+308
             RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(34))
 
             If _parameters.InputType = 0 Then
@@ -231,8 +231,8 @@ Namespace Charting
                         End If
                         _decimalPlaces2 = 0
                         _upperControl = 0
-                        _minorLine = 1.7E+308
-                        _midLine = -1.7E+308
+                        _subgroupMin = 1.7E+308
+                        _subgroupMax = -1.7E+308
 
                         ' RawData is 1-based, sized for every variable first and then cut to the
                         ' number of present values.
@@ -241,22 +241,22 @@ Namespace Charting
                         For _lineCount = 1 To _parameters.NumVars
 
                             If _visibleSeries(_lineCount) = False Then
-                                _lowerWarning = CDbl(_headerCells(_lineCount))
-                                _histogramEdges(_lineCount) = _lowerWarning
-                                MathHelper.UpdateMinMax(_lowerWarning, _boxHeight, _boxWidth)
-                                MathHelper.UpdateMinMax(_lowerWarning, _minorLine, _midLine)
+                                _cellValue = CDbl(_headerCells(_lineCount))
+                                _histogramEdges(_lineCount) = _cellValue
+                                MathHelper.UpdateMinMax(_cellValue, _valueMin, _valueMax)
+                                MathHelper.UpdateMinMax(_cellValue, _subgroupMin, _subgroupMax)
 
                                 'need to get sum of all values
                                 _upperControl = _upperControl + _histogramEdges(_lineCount)
                                 _decimalPlaces2 = _decimalPlaces2 + 1
-                                XbarTypes(_pointIndex).RawData(_decimalPlaces2) = _lowerWarning
+                                XbarTypes(_pointIndex).RawData(_decimalPlaces2) = _cellValue
                             End If
                         Next _lineCount
 
                         XbarTypes(_pointIndex).NumRawData = _decimalPlaces2
                         ReDim Preserve XbarTypes(_pointIndex).RawData(_decimalPlaces2)
                         ' The range over present values only. A single value gives 0.
-                        XbarTypes(_pointIndex).Range = _midLine - _minorLine
+                        XbarTypes(_pointIndex).Range = _subgroupMax - _subgroupMin
 
                         ' Per-segment sums: subgroup count, value count, sum of values and sum of
                         ' ranges. These feed the grand mean and the mean range later.
@@ -370,7 +370,7 @@ Namespace Charting
 
                                 ' These track the smallest and largest subgroup SD for the S-chart
                                 ' axis.
-                                MathHelper.UpdateMinMax(XbarTypes(_pointIndex).StandardDeviation, _lowerSpec, _upperSpec)
+                                MathHelper.UpdateMinMax(XbarTypes(_pointIndex).StandardDeviation, _sdMin, _sdMax)
                                 If Index > 0 Then
                                     _baselineSeries(Index) = _baselineSeries(Index) + XbarTypes(_pointIndex).StandardDeviation
                                 End If
@@ -478,8 +478,8 @@ Namespace Charting
                                 End If
                                 _decimalPlaces2 = 0
                                 _upperControl = 0
-                                _minorLine = 1.7E+308
-                                _midLine = -1.7E+308
+                                _subgroupMin = 1.7E+308
+                                _subgroupMax = -1.7E+308
 
                                 ReDim Preserve XbarTypes(_pointIndex).RawData(_parameters.NumVars)
 
@@ -488,21 +488,21 @@ Namespace Charting
                                     If _valueRecords(_lineCount).IsMissing = False Then
                                         ' VarNo maps the k-th measurement to its position in the
                                         ' row's cell values.
-                                        _lowerWarning = CDbl(_headerCells(_valueRecords(_lineCount).VarNo))
-                                        _histogramEdges(_lineCount) = _lowerWarning
-                                        MathHelper.UpdateMinMax(_lowerWarning, _boxHeight, _boxWidth)
-                                        MathHelper.UpdateMinMax(_lowerWarning, _minorLine, _midLine)
+                                        _cellValue = CDbl(_headerCells(_valueRecords(_lineCount).VarNo))
+                                        _histogramEdges(_lineCount) = _cellValue
+                                        MathHelper.UpdateMinMax(_cellValue, _valueMin, _valueMax)
+                                        MathHelper.UpdateMinMax(_cellValue, _subgroupMin, _subgroupMax)
 
                                         'need to get sum of all values
                                         _upperControl = _upperControl + _histogramEdges(_lineCount)
                                         _decimalPlaces2 = _decimalPlaces2 + 1
-                                        XbarTypes(_pointIndex).RawData(_decimalPlaces2) = _lowerWarning
+                                        XbarTypes(_pointIndex).RawData(_decimalPlaces2) = _cellValue
                                     End If
                                 Next _lineCount
 
                                 XbarTypes(_pointIndex).NumRawData = _decimalPlaces2
                                 ReDim Preserve XbarTypes(_pointIndex).RawData(_decimalPlaces2)
-                                XbarTypes(_pointIndex).Range = _midLine - _minorLine
+                                XbarTypes(_pointIndex).Range = _subgroupMax - _subgroupMin
 
                                 If Index > 0 Then
                                     'For respective segment and stage calculate summaries of what was done above
@@ -594,7 +594,7 @@ Namespace Charting
                                             _colorValues(Index) = _colorValues(Index) + (_decimalPlaces2 - 1)
                                         End If
 
-                                        MathHelper.UpdateMinMax(XbarTypes(_pointIndex).StandardDeviation, _lowerSpec, _upperSpec)
+                                        MathHelper.UpdateMinMax(XbarTypes(_pointIndex).StandardDeviation, _sdMin, _sdMax)
                                         If Index > 0 Then
                                             _baselineSeries(Index) = _baselineSeries(Index) + XbarTypes(_pointIndex).StandardDeviation
                                         End If

@@ -67,8 +67,8 @@ Namespace Charting
         Private MeanTarget As Double
         Private SigmaLimitFactor As Double
         Private _d3Constant As Double
-        Private _boxWidth As Double
-        Private _boxHeight As Double
+        Private _valueMax As Double
+        Private _valueMin As Double
         ''' <summary>
         ''' Round from System.Math rounds midpoints to even unless a MidpointRounding mode is given.
         ''' For example, Round(2.5) gives 2 and Round(0.125, 2) gives 0.12, because 0.125 is exact
@@ -277,8 +277,8 @@ Namespace Charting
         Private _blendMatrix(,) As Double
         Private _blendFactor As Double
         Private _scatterMatrix(,) As Double
-        Private _upperSpec As Double
-        Private _lowerSpec As Double
+        Private _sdMax As Double
+        Private _sdMin As Double
         Private LowerSecondaryLimit As Double
         Private UpperSecondaryLimit As Double
         Private _rulerCount As Integer
@@ -332,7 +332,7 @@ Namespace Charting
         Private _previousValueRecords() As ValueModule.ValueType
         Private _columnNames() As String
         Private _sectionNames() As String
-        Private _lowerWarning As Double
+        Private _cellValue As Double
         Private _upperWarning As Double
         Private _lowerControl As Double
         Private _upperControl As Double
@@ -348,8 +348,8 @@ Namespace Charting
         Private _rawCount As Integer
         Private _lowerSigma As Double
         Private _upperSigma As Double
-        Private _midLine As Double
-        Private _minorLine As Double
+        Private _subgroupMax As Double
+        Private _subgroupMin As Double
         Private _headerCells() As Object
         Private _footerCells() As Object
         Private _histogramCounts() As Double
