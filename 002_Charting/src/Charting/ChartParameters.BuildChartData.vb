@@ -125,10 +125,10 @@ Partial Friend NotInheritable Class ChartParameters
 		SpanValue = -1.7E+308
 
 		'Set count for each segment
-		For MinimumRows = 1 To BinCount
+		For SegmentIndex = 1 To BinCount
 			' Each segment starts at the full subgroup size. Smaller subgroups lower it below.
-			_chartParams.mincount(MinimumRows) = _chartParams.NumVars
-		Next MinimumRows
+			_chartParams.mincount(SegmentIndex) = _chartParams.NumVars
+		Next SegmentIndex
 
 		_chartParams.MaxCount = 0
 		Scale = -1.7E+308
@@ -168,7 +168,7 @@ Partial Friend NotInheritable Class ChartParameters
 				' The row is kept only when at least one measurement is present.
 				If PrintDigits < _chartParams.SubgroupSize Then
 					_chartParams.obscount += 1
-					FontStyle = _chartParams.obscount
+					SubgroupIndex = _chartParams.obscount
 					XbarCharts(_chartParams.obscount).Row = row
 					XbarCharts(_chartParams.obscount).Segment = -1
 					' The last segment whose first row is at or before this row wins. A row inside
@@ -185,7 +185,7 @@ Partial Friend NotInheritable Class ChartParameters
 							End If
 						End If
 					Next SortKey
-					MinimumRows = XbarCharts(_chartParams.obscount).Segment
+					SegmentIndex = XbarCharts(_chartParams.obscount).Segment
 					XbarCharts(_chartParams.obscount).Missing = PrintDigits
 					If _chartParams.LabelVar > 0 Then
 						FileName = CStr(CellGrid(row, _chartParams.SubgroupSize + 1))
@@ -215,7 +215,7 @@ Partial Friend NotInheritable Class ChartParameters
 					PeakValue = -1.7E+308
 					' RawData is sized for every variable, then trimmed to the values present, so
 					' entries run from 1 to LastRow.
-					ReDim Preserve XbarCharts(FontStyle).RawData(_chartParams.NumVars)
+					ReDim Preserve XbarCharts(SubgroupIndex).RawData(_chartParams.NumVars)
 					For SortKey = 1 To _chartParams.NumVars
 						If Not IsMissing(SortKey) Then
 							DefaultValue = CDbl(ExtraValues(SortKey))
@@ -225,52 +225,52 @@ Partial Friend NotInheritable Class ChartParameters
 							MathHelper.CompareLess(DefaultValue, FloorValue, PeakValue)
 							[Step] += GroupVariances(SortKey)
 							LastRow += 1
-							XbarCharts(FontStyle).RawData(LastRow) = DefaultValue
+							XbarCharts(SubgroupIndex).RawData(LastRow) = DefaultValue
 						End If
 					Next SortKey
 
-					XbarCharts(FontStyle).NumRawData = LastRow
-					ReDim Preserve XbarCharts(FontStyle).RawData(LastRow)
+					XbarCharts(SubgroupIndex).NumRawData = LastRow
+					ReDim Preserve XbarCharts(SubgroupIndex).RawData(LastRow)
 					' A single value gives a range of 0.
-					XbarCharts(FontStyle).Range = PeakValue - FloorValue
+					XbarCharts(SubgroupIndex).Range = PeakValue - FloorValue
 
-					If MinimumRows > 0 Then
+					If SegmentIndex > 0 Then
 						'compute number of values used to compute Xbar-bar for Seg
-						_chartParams.Count(MinimumRows) += 1
-						Permutation(MinimumRows) += LastRow
+						_chartParams.Count(SegmentIndex) += 1
+						Permutation(SegmentIndex) += LastRow
 						'Sum Xbar's for each segment
-						ResidualMatrix(MinimumRows, 1) += [Step]
+						ResidualMatrix(SegmentIndex, 1) += [Step]
 						'Sum ranges for each segment
-						CenterLine(MinimumRows) += XbarCharts(FontStyle).Range
+						CenterLine(SegmentIndex) += XbarCharts(SubgroupIndex).Range
 					End If
-					XbarCharts(FontStyle).Count = LastRow
+					XbarCharts(SubgroupIndex).Count = LastRow
 					[Step] /= LastRow
-					XbarCharts(FontStyle).xbar = [Step]
+					XbarCharts(SubgroupIndex).xbar = [Step]
 					' -1.7E+308 marks these values as not yet computed. ShowMA and ShowEwmaXbar
 					' reset the same fields.
 					If _chartParams.ShowMA = 1 Then
-						XbarCharts(FontStyle).Ewmaxbar = -1.7E+308
-						XbarCharts(FontStyle).ExLimits.Upper = -1.7E+308
-						XbarCharts(FontStyle).ExLimits.Lower = -1.7E+308
+						XbarCharts(SubgroupIndex).Ewmaxbar = -1.7E+308
+						XbarCharts(SubgroupIndex).ExLimits.Upper = -1.7E+308
+						XbarCharts(SubgroupIndex).ExLimits.Lower = -1.7E+308
 					End If
 					If _chartParams.ShowEwmaXbar = 1 Then
-						XbarCharts(FontStyle).Ewmaxbar = -1.7E+308
-						XbarCharts(FontStyle).ExLimits.Upper = -1.7E+308
-						XbarCharts(FontStyle).ExLimits.Lower = -1.7E+308
+						XbarCharts(SubgroupIndex).Ewmaxbar = -1.7E+308
+						XbarCharts(SubgroupIndex).ExLimits.Upper = -1.7E+308
+						XbarCharts(SubgroupIndex).ExLimits.Lower = -1.7E+308
 					End If
 					If _chartParams.ShowEwmaR = 1 Then
-						XbarCharts(FontStyle).EwmaRbar = -1.7E+308
-						XbarCharts(FontStyle).ErLimits.Upper = -1.7E+308
-						XbarCharts(FontStyle).ErLimits.Lower = -1.7E+308
+						XbarCharts(SubgroupIndex).EwmaRbar = -1.7E+308
+						XbarCharts(SubgroupIndex).ErLimits.Upper = -1.7E+308
+						XbarCharts(SubgroupIndex).ErLimits.Lower = -1.7E+308
 					End If
 					'Store the minimum and maximum range values for the selected data
-					MathHelper.CompareLess(XbarCharts(FontStyle).Range, LowerControlLimit, UpperControlLimit)
+					MathHelper.CompareLess(XbarCharts(SubgroupIndex).Range, LowerControlLimit, UpperControlLimit)
 					'Store the minimum and maximum averages for the selected data
-					MathHelper.CompareLess(XbarCharts(FontStyle).xbar, AxisLength, AxisOrigin)
+					MathHelper.CompareLess(XbarCharts(SubgroupIndex).xbar, AxisLength, AxisOrigin)
 					' AndAlso keeps mincount from being indexed for rows outside every segment.
 					' mincount only falls from its NumVars start.
-					If (LastRow > 0 And MinimumRows > 0) AndAlso LastRow < _chartParams.mincount(MinimumRows) Then
-						_chartParams.mincount(MinimumRows) = LastRow
+					If (LastRow > 0 And SegmentIndex > 0) AndAlso LastRow < _chartParams.mincount(SegmentIndex) Then
+						_chartParams.mincount(SegmentIndex) = LastRow
 					End If
 
 					'Keep track of the largest number of values used to compute subgroup xbar.
@@ -279,28 +279,28 @@ Partial Friend NotInheritable Class ChartParameters
 					End If
 
 					'Keep track of the largest number of values used to compute subgroup xbar in each segment.
-					If MinimumRows > 0 AndAlso LastRow > BinIndices(MinimumRows) Then
-						BinIndices(MinimumRows) = LastRow
+					If SegmentIndex > 0 AndAlso LastRow > BinIndices(SegmentIndex) Then
+						BinIndices(SegmentIndex) = LastRow
 					End If
-					If MinimumRows > 0 Then CumulativeCounts(MinimumRows) += 1
+					If SegmentIndex > 0 Then CumulativeCounts(SegmentIndex) += 1
 
 					If LastRow > 1 Then
-						If MinimumRows > 0 Then FrequencyCounts(MinimumRows) += 1
+						If SegmentIndex > 0 Then FrequencyCounts(SegmentIndex) += 1
 						SeriesCount = 0
-						XbarCharts(FontStyle).StandardDeviation = 0
+						XbarCharts(SubgroupIndex).StandardDeviation = 0
 						For SortKey = 1 To _chartParams.NumVars
 							If Not IsMissing(SortKey) Then
 								LowerBound = GroupVariances(SortKey) - [Step]
 								LowerBound *= LowerBound
-								XbarCharts(FontStyle).SSTotal += LowerBound
-								If MinimumRows > 0 Then TopValues(MinimumRows) += LowerBound
-								XbarCharts(FontStyle).StandardDeviation += LowerBound
+								XbarCharts(SubgroupIndex).SSTotal += LowerBound
+								If SegmentIndex > 0 Then TopValues(SegmentIndex) += LowerBound
+								XbarCharts(SubgroupIndex).StandardDeviation += LowerBound
 								' SeriesCount skips the first present value, so each subgroup adds
 								' n - 1 to SsTotalCount and BottomValues. With four values that is
 								' 3. TopValues over BottomValues later gives the pooled variance.
 								If SeriesCount = 1 Then
-									XbarCharts(FontStyle).SsTotalCount += 1
-									If MinimumRows > 0 Then BottomValues(MinimumRows) += 1
+									XbarCharts(SubgroupIndex).SsTotalCount += 1
+									If SegmentIndex > 0 Then BottomValues(SegmentIndex) += 1
 								End If
 								SeriesCount = 1
 							End If
@@ -308,22 +308,22 @@ Partial Friend NotInheritable Class ChartParameters
 						' When every value in the subgroup is equal, the deviation stays zero. The
 						' subgroup then stays out of the pooled sums and the SD extremes. It is
 						' still counted in Count, so it lowers the average S computed below.
-						If XbarCharts(FontStyle).StandardDeviation > 0 Then
-							XbarCharts(FontStyle).StandardDeviation = Sqrt(XbarCharts(FontStyle).StandardDeviation / (LastRow - 1))
-							If MinimumRows > 0 Then
+						If XbarCharts(SubgroupIndex).StandardDeviation > 0 Then
+							XbarCharts(SubgroupIndex).StandardDeviation = Sqrt(XbarCharts(SubgroupIndex).StandardDeviation / (LastRow - 1))
+							If SegmentIndex > 0 Then
 								' s squared times (n - 1) restores the sum of squared deviations.
 								' Divided by RightValues, it gives the pooled SD in ScatterWeights
 								' column 1.
-								LeftValues(MinimumRows) += XbarCharts(FontStyle).StandardDeviation * XbarCharts(FontStyle).StandardDeviation * (LastRow - 1)
-								RightValues(MinimumRows) += LastRow - 1
+								LeftValues(SegmentIndex) += XbarCharts(SubgroupIndex).StandardDeviation * XbarCharts(SubgroupIndex).StandardDeviation * (LastRow - 1)
+								RightValues(SegmentIndex) += LastRow - 1
 							End If
-							MathHelper.CompareLess(XbarCharts(FontStyle).StandardDeviation, KernelWidth, SpanValue)
-							If MinimumRows > 0 Then BoundValues(MinimumRows) += XbarCharts(FontStyle).StandardDeviation
+							MathHelper.CompareLess(XbarCharts(SubgroupIndex).StandardDeviation, KernelWidth, SpanValue)
+							If SegmentIndex > 0 Then BoundValues(SegmentIndex) += XbarCharts(SubgroupIndex).StandardDeviation
 						End If
-					ElseIf Not IsMissing(1) AndAlso MinimumRows > 0 Then
-						XValues(MinimumRows) += 1
-						ZValues(MinimumRows) += GroupVariances(1)
-						YValues(MinimumRows) += GroupVariances(1) * GroupVariances(1)
+					ElseIf Not IsMissing(1) AndAlso SegmentIndex > 0 Then
+						XValues(SegmentIndex) += 1
+						ZValues(SegmentIndex) += GroupVariances(1)
+						YValues(SegmentIndex) += GroupVariances(1) * GroupVariances(1)
 					End If
 				End If
 			Next row
@@ -353,7 +353,7 @@ Partial Friend NotInheritable Class ChartParameters
 						' entry's VarNo column.
 						If PrintDigits < _chartParams.NumVars Then
 							_chartParams.obscount += 1
-							FontStyle = _chartParams.obscount
+							SubgroupIndex = _chartParams.obscount
 							XbarCharts(_chartParams.obscount).Row = CurrentRow
 							XbarCharts(_chartParams.obscount).Segment = -1
 							For SortKey = 1 To _chartParams.CalcRows.NumSegments
@@ -365,7 +365,7 @@ Partial Friend NotInheritable Class ChartParameters
 									End If
 								End If
 							Next SortKey
-							MinimumRows = XbarCharts(_chartParams.obscount).Segment
+							SegmentIndex = XbarCharts(_chartParams.obscount).Segment
 							XbarCharts(_chartParams.obscount).Missing = PrintDigits
 							If _chartParams.LabelVar > 0 Then
 								FileName = CStr(ExtraValues(_chartParams.LabelVar))
@@ -392,7 +392,7 @@ Partial Friend NotInheritable Class ChartParameters
 							[Step] = 0
 							FloorValue = 1.7E+308
 							PeakValue = -1.7E+308
-							ReDim Preserve XbarCharts(FontStyle).RawData(_chartParams.NumVars)
+							ReDim Preserve XbarCharts(SubgroupIndex).RawData(_chartParams.NumVars)
 
 							For SortKey = 1 To _chartParams.NumVars
 								If Not ValueEntries(SortKey).IsMissing Then
@@ -403,47 +403,47 @@ Partial Friend NotInheritable Class ChartParameters
 									MathHelper.CompareLess(DefaultValue, FloorValue, PeakValue)
 									[Step] += GroupVariances(SortKey)
 									LastRow += 1
-									XbarCharts(FontStyle).RawData(LastRow) = DefaultValue
+									XbarCharts(SubgroupIndex).RawData(LastRow) = DefaultValue
 								End If
 							Next SortKey
 
-							XbarCharts(FontStyle).NumRawData = LastRow
-							ReDim Preserve XbarCharts(FontStyle).RawData(LastRow)
-							XbarCharts(FontStyle).Range = PeakValue - FloorValue
+							XbarCharts(SubgroupIndex).NumRawData = LastRow
+							ReDim Preserve XbarCharts(SubgroupIndex).RawData(LastRow)
+							XbarCharts(SubgroupIndex).Range = PeakValue - FloorValue
 
-							If MinimumRows > 0 Then
+							If SegmentIndex > 0 Then
 								'compute number of values used to compute Xbar-bar for Seg
-								_chartParams.Count(MinimumRows) += 1
-								Permutation(MinimumRows) += LastRow
+								_chartParams.Count(SegmentIndex) += 1
+								Permutation(SegmentIndex) += LastRow
 								'Sum Xbar's for each segment
-								ResidualMatrix(MinimumRows, 1) += [Step]
+								ResidualMatrix(SegmentIndex, 1) += [Step]
 								'Sum ranges for each segment
-								CenterLine(MinimumRows) += XbarCharts(FontStyle).Range
+								CenterLine(SegmentIndex) += XbarCharts(SubgroupIndex).Range
 							End If
-							XbarCharts(FontStyle).Count = LastRow
+							XbarCharts(SubgroupIndex).Count = LastRow
 							[Step] /= LastRow
-							XbarCharts(FontStyle).xbar = [Step]
+							XbarCharts(SubgroupIndex).xbar = [Step]
 							If _chartParams.ShowMA = 1 Then
-								XbarCharts(FontStyle).Ewmaxbar = -1.7E+308
-								XbarCharts(FontStyle).ExLimits.Upper = -1.7E+308
-								XbarCharts(FontStyle).ExLimits.Lower = -1.7E+308
+								XbarCharts(SubgroupIndex).Ewmaxbar = -1.7E+308
+								XbarCharts(SubgroupIndex).ExLimits.Upper = -1.7E+308
+								XbarCharts(SubgroupIndex).ExLimits.Lower = -1.7E+308
 							End If
 							If _chartParams.ShowEwmaXbar = 1 Then
-								XbarCharts(FontStyle).Ewmaxbar = -1.7E+308
-								XbarCharts(FontStyle).ExLimits.Upper = -1.7E+308
-								XbarCharts(FontStyle).ExLimits.Lower = -1.7E+308
+								XbarCharts(SubgroupIndex).Ewmaxbar = -1.7E+308
+								XbarCharts(SubgroupIndex).ExLimits.Upper = -1.7E+308
+								XbarCharts(SubgroupIndex).ExLimits.Lower = -1.7E+308
 							End If
 							If _chartParams.ShowEwmaR = 1 Then
-								XbarCharts(FontStyle).EwmaRbar = -1.7E+308
-								XbarCharts(FontStyle).ErLimits.Upper = -1.7E+308
-								XbarCharts(FontStyle).ErLimits.Lower = -1.7E+308
+								XbarCharts(SubgroupIndex).EwmaRbar = -1.7E+308
+								XbarCharts(SubgroupIndex).ErLimits.Upper = -1.7E+308
+								XbarCharts(SubgroupIndex).ErLimits.Lower = -1.7E+308
 							End If
 							'Store the minimum and maximum range values for the selected data
-							MathHelper.CompareLess(XbarCharts(FontStyle).Range, LowerControlLimit, UpperControlLimit)
+							MathHelper.CompareLess(XbarCharts(SubgroupIndex).Range, LowerControlLimit, UpperControlLimit)
 							'Store the minimum and maximum averages for the selected data
-							MathHelper.CompareLess(XbarCharts(FontStyle).xbar, AxisLength, AxisOrigin)
-							If (LastRow > 0 And MinimumRows > 0) AndAlso LastRow < _chartParams.mincount(MinimumRows) Then
-								_chartParams.mincount(MinimumRows) = LastRow
+							MathHelper.CompareLess(XbarCharts(SubgroupIndex).xbar, AxisLength, AxisOrigin)
+							If (LastRow > 0 And SegmentIndex > 0) AndAlso LastRow < _chartParams.mincount(SegmentIndex) Then
+								_chartParams.mincount(SegmentIndex) = LastRow
 							End If
 
 							'Keep track of the largest number of values used to compute subgroup xbar.
@@ -452,42 +452,42 @@ Partial Friend NotInheritable Class ChartParameters
 							End If
 
 							'Keep track of the largest number of values used to compute subgroup xbar in each segment.
-							If MinimumRows > 0 AndAlso LastRow > BinIndices(MinimumRows) Then
-								BinIndices(MinimumRows) = LastRow
+							If SegmentIndex > 0 AndAlso LastRow > BinIndices(SegmentIndex) Then
+								BinIndices(SegmentIndex) = LastRow
 							End If
-							If MinimumRows > 0 Then CumulativeCounts(MinimumRows) += 1
+							If SegmentIndex > 0 Then CumulativeCounts(SegmentIndex) += 1
 
 							If LastRow > 1 Then
-								If MinimumRows > 0 Then FrequencyCounts(MinimumRows) += 1
+								If SegmentIndex > 0 Then FrequencyCounts(SegmentIndex) += 1
 								SeriesCount = 0
-								XbarCharts(FontStyle).StandardDeviation = 0
+								XbarCharts(SubgroupIndex).StandardDeviation = 0
 								For SortKey = 1 To _chartParams.NumVars
 									If Not ValueEntries(SortKey).IsMissing Then
 										LowerBound = GroupVariances(SortKey) - [Step]
 										LowerBound *= LowerBound
-										XbarCharts(FontStyle).SSTotal += LowerBound
-										If MinimumRows > 0 Then TopValues(MinimumRows) += LowerBound
-										XbarCharts(FontStyle).StandardDeviation += LowerBound
+										XbarCharts(SubgroupIndex).SSTotal += LowerBound
+										If SegmentIndex > 0 Then TopValues(SegmentIndex) += LowerBound
+										XbarCharts(SubgroupIndex).StandardDeviation += LowerBound
 										If SeriesCount = 1 Then
-											XbarCharts(FontStyle).SsTotalCount += 1
-											If MinimumRows > 0 Then BottomValues(MinimumRows) += 1
+											XbarCharts(SubgroupIndex).SsTotalCount += 1
+											If SegmentIndex > 0 Then BottomValues(SegmentIndex) += 1
 										End If
 										SeriesCount = 1
 									End If
 								Next SortKey
-								If XbarCharts(FontStyle).StandardDeviation > 0 Then
-									XbarCharts(FontStyle).StandardDeviation = Sqrt(XbarCharts(FontStyle).StandardDeviation / (LastRow - 1))
-									If MinimumRows > 0 Then
-										LeftValues(MinimumRows) += XbarCharts(FontStyle).StandardDeviation * XbarCharts(FontStyle).StandardDeviation * (LastRow - 1)
-										RightValues(MinimumRows) += LastRow - 1
+								If XbarCharts(SubgroupIndex).StandardDeviation > 0 Then
+									XbarCharts(SubgroupIndex).StandardDeviation = Sqrt(XbarCharts(SubgroupIndex).StandardDeviation / (LastRow - 1))
+									If SegmentIndex > 0 Then
+										LeftValues(SegmentIndex) += XbarCharts(SubgroupIndex).StandardDeviation * XbarCharts(SubgroupIndex).StandardDeviation * (LastRow - 1)
+										RightValues(SegmentIndex) += LastRow - 1
 									End If
-									MathHelper.CompareLess(XbarCharts(FontStyle).StandardDeviation, KernelWidth, SpanValue)
-									If MinimumRows > 0 Then BoundValues(MinimumRows) += XbarCharts(FontStyle).StandardDeviation
+									MathHelper.CompareLess(XbarCharts(SubgroupIndex).StandardDeviation, KernelWidth, SpanValue)
+									If SegmentIndex > 0 Then BoundValues(SegmentIndex) += XbarCharts(SubgroupIndex).StandardDeviation
 								End If
-							ElseIf Not ValueEntries(1).IsMissing AndAlso MinimumRows > 0 Then
-								XValues(MinimumRows) += 1
-								ZValues(MinimumRows) += GroupVariances(1)
-								YValues(MinimumRows) += GroupVariances(1) * GroupVariances(1)
+							ElseIf Not ValueEntries(1).IsMissing AndAlso SegmentIndex > 0 Then
+								XValues(SegmentIndex) += 1
+								ZValues(SegmentIndex) += GroupVariances(1)
+								YValues(SegmentIndex) += GroupVariances(1) * GroupVariances(1)
 							End If
 						End If
 					End If
@@ -510,22 +510,22 @@ Partial Friend NotInheritable Class ChartParameters
 		'Set minimum and maximum row numbers for each segment
 		If ColumnSpan <> 0 Then
 			ReDim ColumnOrder(BinCount)
-			For MinimumRows = 1 To BinCount
-				ColumnOrder(MinimumRows) = _chartParams.Last
-			Next MinimumRows
+			For SegmentIndex = 1 To BinCount
+				ColumnOrder(SegmentIndex) = _chartParams.Last
+			Next SegmentIndex
 			ReDim RowOrder(BinCount)
-			For FontStyle = 1 To _chartParams.obscount
-				MinimumRows = Abs(XbarCharts(FontStyle).Segment)
-				If MinimumRows > 0 Then
-					CurrentRow = XbarCharts(FontStyle).Row
-					If CurrentRow > RowOrder(MinimumRows) Then
-						RowOrder(MinimumRows) = CurrentRow
+			For SubgroupIndex = 1 To _chartParams.obscount
+				SegmentIndex = Abs(XbarCharts(SubgroupIndex).Segment)
+				If SegmentIndex > 0 Then
+					CurrentRow = XbarCharts(SubgroupIndex).Row
+					If CurrentRow > RowOrder(SegmentIndex) Then
+						RowOrder(SegmentIndex) = CurrentRow
 					End If
-					If CurrentRow < ColumnOrder(MinimumRows) Then
-						ColumnOrder(MinimumRows) = CurrentRow
+					If CurrentRow < ColumnOrder(SegmentIndex) Then
+						ColumnOrder(SegmentIndex) = CurrentRow
 					End If
 				End If
-			Next FontStyle
+			Next SubgroupIndex
 		End If
 
 		AppHelpers.Tick()
@@ -540,7 +540,7 @@ Partial Friend NotInheritable Class ChartParameters
 
 		' The constants depend only on MaxCount. Individuals data uses n = 2 because a moving
 		' range spans two consecutive points.
-		For MinimumRows = 1 To BinCount
+		For SegmentIndex = 1 To BinCount
 			If _chartParams.MaxCount > 1 Then
 				Residual = MathHelper2.ComputeD2(_chartParams.MaxCount, SampleValues)
 				Target = MathHelper2.ComputeD3(_chartParams.MaxCount, FittedValues)
@@ -554,14 +554,14 @@ Partial Friend NotInheritable Class ChartParameters
 			End If
 
 			' A pooled variance needs at least two degrees of freedom; otherwise it is 0.
-			If BottomValues(MinimumRows) > 1 Then
-				Probabilities(MinimumRows) = TopValues(MinimumRows) / BottomValues(MinimumRows)
+			If BottomValues(SegmentIndex) > 1 Then
+				Probabilities(SegmentIndex) = TopValues(SegmentIndex) / BottomValues(SegmentIndex)
 				If DegreesOfFreedom = 1 Then
-					ScatterWeights(MinimumRows, 1) = Sqrt(LeftValues(MinimumRows) / RightValues(MinimumRows))
+					ScatterWeights(SegmentIndex, 1) = Sqrt(LeftValues(SegmentIndex) / RightValues(SegmentIndex))
 				End If
 			Else
-				Probabilities(MinimumRows) = 0
-				ScatterWeights(MinimumRows, 1) = 0
+				Probabilities(SegmentIndex) = 0
+				ScatterWeights(SegmentIndex, 1) = 0
 			End If
 
 			If _chartParams.MaxCount = 1 Then
@@ -586,21 +586,21 @@ Partial Friend NotInheritable Class ChartParameters
 				' ranges from all segments. Each range is the absolute change from the previous
 				' mean that is not a sentinel. With no seed, the first range is the sentinel.
 				' Example: means 5, 8, 6 give ranges sentinel, 3, 2, so Precision is 2.5.
-				For FontStyle = 1 To _chartParams.obscount
-					If FontStyle Mod 1000 = 0 Then
+				For SubgroupIndex = 1 To _chartParams.obscount
+					If SubgroupIndex Mod 1000 = 0 Then
 						AppHelpers.Tick()
 						With _panel
-							RichTextHelper.AppendNote(.RichTextBox_Notes, StringTable2.GetText(268331) & FontStyle)
+							RichTextHelper.AppendNote(.RichTextBox_Notes, StringTable2.GetText(268331) & SubgroupIndex)
 						End With
 					End If
-					Tally = XbarCharts(FontStyle).xbar
+					Tally = XbarCharts(SubgroupIndex).xbar
 					If YOffset <> -1.7E+308 And Tally <> -1.7E+308 Then
 						RoundingDigits += 1
-						XbarCharts(FontStyle).Range = Abs(YOffset - Tally)
-						MathHelper.CompareLess(XbarCharts(FontStyle).Range, LowerControlLimit, UpperControlLimit)
-						AxisScale += XbarCharts(FontStyle).Range
+						XbarCharts(SubgroupIndex).Range = Abs(YOffset - Tally)
+						MathHelper.CompareLess(XbarCharts(SubgroupIndex).Range, LowerControlLimit, UpperControlLimit)
+						AxisScale += XbarCharts(SubgroupIndex).Range
 					Else
-						XbarCharts(FontStyle).Range = -1.7E+308
+						XbarCharts(SubgroupIndex).Range = -1.7E+308
 					End If
 
 					' A sentinel mean leaves the previous mean in place, so the next range spans
@@ -608,7 +608,7 @@ Partial Friend NotInheritable Class ChartParameters
 					If Tally <> -1.7E+308 Then
 						YOffset = Tally
 					End If
-				Next FontStyle
+				Next SubgroupIndex
 
 				AppHelpers.Tick()
 				If RoundingDigits > 0 Then
@@ -618,42 +618,42 @@ Partial Friend NotInheritable Class ChartParameters
 				End If
 			End If
 
-			If Permutation(MinimumRows) > 0 Then
-				ProbabilityMatrix(MinimumRows, 1) = ResidualMatrix(MinimumRows, 1) / Permutation(MinimumRows)
-				ProbabilityMatrix(MinimumRows, 2) = ProbabilityMatrix(MinimumRows, 1)
-				ProbabilityMatrix(MinimumRows, 3) = ProbabilityMatrix(MinimumRows, 1)
+			If Permutation(SegmentIndex) > 0 Then
+				ProbabilityMatrix(SegmentIndex, 1) = ResidualMatrix(SegmentIndex, 1) / Permutation(SegmentIndex)
+				ProbabilityMatrix(SegmentIndex, 2) = ProbabilityMatrix(SegmentIndex, 1)
+				ProbabilityMatrix(SegmentIndex, 3) = ProbabilityMatrix(SegmentIndex, 1)
 			End If
 
-			If _chartParams.Count(MinimumRows) > 0 Then
+			If _chartParams.Count(SegmentIndex) > 0 Then
 				If _chartParams.MaxCount > 1 Then
 					' Rbar and Sbar average over every subgroup in the segment, including
 					' one-value subgroups.
-					CorrelationMatrix(MinimumRows, 2) = CenterLine(MinimumRows) / _chartParams.Count(MinimumRows)
-					CorrelationMatrix(MinimumRows, 3) = CorrelationMatrix(MinimumRows, 2)
-					CorrelationMatrix(MinimumRows, 1) = CorrelationMatrix(MinimumRows, 2)
-					SmoothingMatrix(MinimumRows, 3) = BoundValues(MinimumRows) / _chartParams.Count(MinimumRows)
-					SmoothingMatrix(MinimumRows, 2) = SmoothingMatrix(MinimumRows, 3)
-					SmoothingMatrix(MinimumRows, 1) = ScatterWeights(MinimumRows, 1)
+					CorrelationMatrix(SegmentIndex, 2) = CenterLine(SegmentIndex) / _chartParams.Count(SegmentIndex)
+					CorrelationMatrix(SegmentIndex, 3) = CorrelationMatrix(SegmentIndex, 2)
+					CorrelationMatrix(SegmentIndex, 1) = CorrelationMatrix(SegmentIndex, 2)
+					SmoothingMatrix(SegmentIndex, 3) = BoundValues(SegmentIndex) / _chartParams.Count(SegmentIndex)
+					SmoothingMatrix(SegmentIndex, 2) = SmoothingMatrix(SegmentIndex, 3)
+					SmoothingMatrix(SegmentIndex, 1) = ScatterWeights(SegmentIndex, 1)
 				Else
-					CorrelationMatrix(MinimumRows, 2) = Precision
-					CorrelationMatrix(MinimumRows, 3) = Precision
-					CorrelationMatrix(MinimumRows, 1) = Precision
-					SmoothingMatrix(MinimumRows, 3) = 0
-					SmoothingMatrix(MinimumRows, 2) = 0
+					CorrelationMatrix(SegmentIndex, 2) = Precision
+					CorrelationMatrix(SegmentIndex, 3) = Precision
+					CorrelationMatrix(SegmentIndex, 1) = Precision
+					SmoothingMatrix(SegmentIndex, 3) = 0
+					SmoothingMatrix(SegmentIndex, 2) = 0
 
-					If XValues(MinimumRows) > 0 Then
-						ZValues(MinimumRows) = ZValues(MinimumRows) / XValues(MinimumRows)
+					If XValues(SegmentIndex) > 0 Then
+						ZValues(SegmentIndex) = ZValues(SegmentIndex) / XValues(SegmentIndex)
 						' Variance comes from the sum and the sum of squares with n - 1. It is
 						' clamped at zero because rounding can make it slightly negative, then
 						' square-rooted and divided by the C4 value. Example: 2, 4, 6 give (56 -
 						' 48) / 2 = 4, so 2 before C4.
-						SmoothingMatrix(MinimumRows, 1) = (YValues(MinimumRows) - ZValues(MinimumRows) * ZValues(MinimumRows) * XValues(MinimumRows)) / (XValues(MinimumRows) - 1)
-						If SmoothingMatrix(MinimumRows, 1) < 0 Then
-							SmoothingMatrix(MinimumRows, 1) = 0
+						SmoothingMatrix(SegmentIndex, 1) = (YValues(SegmentIndex) - ZValues(SegmentIndex) * ZValues(SegmentIndex) * XValues(SegmentIndex)) / (XValues(SegmentIndex) - 1)
+						If SmoothingMatrix(SegmentIndex, 1) < 0 Then
+							SmoothingMatrix(SegmentIndex, 1) = 0
 						End If
-						SmoothingMatrix(MinimumRows, 1) = Sqrt(SmoothingMatrix(MinimumRows, 1))
-						LowerLimit = MathHelper2.ComputeC4(XValues(MinimumRows))
-						ScatterWeights(MinimumRows, 1) = SmoothingMatrix(MinimumRows, 1) / LowerLimit
+						SmoothingMatrix(SegmentIndex, 1) = Sqrt(SmoothingMatrix(SegmentIndex, 1))
+						LowerLimit = MathHelper2.ComputeC4(XValues(SegmentIndex))
+						ScatterWeights(SegmentIndex, 1) = SmoothingMatrix(SegmentIndex, 1) / LowerLimit
 					End If
 				End If
 			End If
@@ -681,68 +681,68 @@ Partial Friend NotInheritable Class ChartParameters
 			' ParameterCount.
 			If DegreesOfFreedom = 1 Then
 				If DecimalPlaces = 0 Then
-					ScatterWeights(MinimumRows, 0) = 0
+					ScatterWeights(SegmentIndex, 0) = 0
 				ElseIf _chartParams.StageType = 0 Then
-					ScatterWeights(MinimumRows, 0) = _chartParams.FixedSigma
-				ElseIf MinimumRows <= ParameterCount Then
-					ScatterWeights(MinimumRows, 0) = Errors(MinimumRows)
+					ScatterWeights(SegmentIndex, 0) = _chartParams.FixedSigma
+				ElseIf SegmentIndex <= ParameterCount Then
+					ScatterWeights(SegmentIndex, 0) = Errors(SegmentIndex)
 				Else
-					ScatterWeights(MinimumRows, 0) = Errors(TermCount)
+					ScatterWeights(SegmentIndex, 0) = Errors(TermCount)
 				End If
 			End If
 
 			' Column 0 derives Rbar and Sbar from the given sigma. When MissingCount is 1, Sbar is
 			' sigma itself.
-			CorrelationMatrix(MinimumRows, 0) = ScatterWeights(MinimumRows, 0) * Correlation
+			CorrelationMatrix(SegmentIndex, 0) = ScatterWeights(SegmentIndex, 0) * Correlation
 			If MissingCount = 1 Then
-				SmoothingMatrix(MinimumRows, 0) = ScatterWeights(MinimumRows, 0)
+				SmoothingMatrix(SegmentIndex, 0) = ScatterWeights(SegmentIndex, 0)
 			Else
-				SmoothingMatrix(MinimumRows, 0) = ScatterWeights(MinimumRows, 0) * AxisStep
+				SmoothingMatrix(SegmentIndex, 0) = ScatterWeights(SegmentIndex, 0) * AxisStep
 			End If
 
 			' The same choice applies to the mean: zero, the fixed mean, or the staged prediction,
 			' with the TermCount entry serving segments past TermCount.
 			If DegreesOfFreedom = 1 Then
 				If _chartParams.FixedMeanInt = 0 Then
-					ProbabilityMatrix(MinimumRows, 0) = 0
+					ProbabilityMatrix(SegmentIndex, 0) = 0
 				ElseIf _chartParams.StageType = 0 Then
-					ProbabilityMatrix(MinimumRows, 0) = _chartParams.fixedxbar
-				ElseIf MinimumRows <= TermCount Then
-					ProbabilityMatrix(MinimumRows, 0) = Predictions(MinimumRows)
+					ProbabilityMatrix(SegmentIndex, 0) = _chartParams.fixedxbar
+				ElseIf SegmentIndex <= TermCount Then
+					ProbabilityMatrix(SegmentIndex, 0) = Predictions(SegmentIndex)
 				Else
-					ProbabilityMatrix(MinimumRows, 0) = Predictions(TermCount)
+					ProbabilityMatrix(SegmentIndex, 0) = Predictions(TermCount)
 				End If
 			End If
 
 			AppHelpers.Tick()
-			_sigmaTable(MinimumRows, 0) = ScatterWeights(MinimumRows, 0)
-			CovarianceMatrix(MinimumRows, 0) = CorrelationMatrix(MinimumRows, 0)
-			_altMeanTable(MinimumRows, 0) = SmoothingMatrix(MinimumRows, 0)
-			ResidualMatrix(MinimumRows, 0) = ProbabilityMatrix(MinimumRows, 0)
+			_sigmaTable(SegmentIndex, 0) = ScatterWeights(SegmentIndex, 0)
+			CovarianceMatrix(SegmentIndex, 0) = CorrelationMatrix(SegmentIndex, 0)
+			_altMeanTable(SegmentIndex, 0) = SmoothingMatrix(SegmentIndex, 0)
+			ResidualMatrix(SegmentIndex, 0) = ProbabilityMatrix(SegmentIndex, 0)
 			' Columns 2 and 3 turn the average range and the average SD back into sigma estimates.
 			' Column 0 was set above.
-			ScatterWeights(MinimumRows, 2) = CorrelationMatrix(MinimumRows, 2) / Correlation
-			ScatterWeights(MinimumRows, 3) = SmoothingMatrix(MinimumRows, 3) / AxisStep
-			ScatterWeights(MinimumRows, 1) = SmoothingMatrix(MinimumRows, 1)
+			ScatterWeights(SegmentIndex, 2) = CorrelationMatrix(SegmentIndex, 2) / Correlation
+			ScatterWeights(SegmentIndex, 3) = SmoothingMatrix(SegmentIndex, 3) / AxisStep
+			ScatterWeights(SegmentIndex, 1) = SmoothingMatrix(SegmentIndex, 1)
 			For SortKey = 1 To 3
-				_sigmaTable(MinimumRows, SortKey) = ScatterWeights(MinimumRows, SortKey)
-				_altMeanTable(MinimumRows, SortKey) = SmoothingMatrix(MinimumRows, SortKey)
-				ResidualMatrix(MinimumRows, SortKey) = ProbabilityMatrix(MinimumRows, SortKey)
-				CovarianceMatrix(MinimumRows, SortKey) = CorrelationMatrix(MinimumRows, SortKey)
+				_sigmaTable(SegmentIndex, SortKey) = ScatterWeights(SegmentIndex, SortKey)
+				_altMeanTable(SegmentIndex, SortKey) = SmoothingMatrix(SegmentIndex, SortKey)
+				ResidualMatrix(SegmentIndex, SortKey) = ProbabilityMatrix(SegmentIndex, SortKey)
+				CovarianceMatrix(SegmentIndex, SortKey) = CorrelationMatrix(SegmentIndex, SortKey)
 			Next SortKey
-		Next MinimumRows
+		Next SegmentIndex
 
 		If DegreesOfFreedom = 1 Then
-			For MinimumRows = 1 To BinCount
+			For SegmentIndex = 1 To BinCount
 				' The chosen column becomes sigma. The mean is the segment grand mean unless
 				' FixedMeanInt is set.
-				ScatterWeights(MinimumRows, 0) = _sigmaTable(MinimumRows, ReferenceCount)
+				ScatterWeights(SegmentIndex, 0) = _sigmaTable(SegmentIndex, ReferenceCount)
 				If _chartParams.FixedMeanInt = 0 Then
-					ProbabilityMatrix(MinimumRows, 0) = ResidualMatrix(MinimumRows, 1)
+					ProbabilityMatrix(SegmentIndex, 0) = ResidualMatrix(SegmentIndex, 1)
 				Else
-					ProbabilityMatrix(MinimumRows, 0) = ResidualMatrix(MinimumRows, 0)
+					ProbabilityMatrix(SegmentIndex, 0) = ResidualMatrix(SegmentIndex, 0)
 				End If
-			Next MinimumRows
+			Next SegmentIndex
 		End If
 
 		' At each change of segment number, including negative ones, the index of the last

@@ -39,21 +39,21 @@ Namespace Charting
                     ReportPrinter.WriteSections(Ranks(1), _messages(129) & YAxisLabel, 129, 130, 7, RowNames, SectionIndex, _messages, _rulers, SectionLists, ReferenceType)
                 End If
             End If
-            ' MinimumRows is a field, not a local, so the current range index stays visible to the
+            ' SegmentIndex is a field, not a local, so the current range index stays visible to the
             ' methods called in the body and holds BinCount + 1 after the loop. If BinCount is
             ' below 1 the body never runs.
-            For MinimumRows = 1 To BinCount
+            For SegmentIndex = 1 To BinCount
                 If DegreesOfFreedom = 1 Then
                     If _chartParams.InputType = 1 Then
                         If (_chartParams.CalcRows.RowKeepMethod = 0) Then
-                            XAxisLabel = "Original Chart " & _chartParams.CalcRows.rFirst(MinimumRows) & " - " & _chartParams.CalcRows.RLast(MinimumRows)
+                            XAxisLabel = "Original Chart " & _chartParams.CalcRows.rFirst(SegmentIndex) & " - " & _chartParams.CalcRows.RLast(SegmentIndex)
                         Else
-                            XAxisLabel = "Original Chart " & _chartParams.CalcRows.rFirst(MinimumRows) & " - " & _chartParams.CalcRows.RLast(MinimumRows) & Label
+                            XAxisLabel = "Original Chart " & _chartParams.CalcRows.rFirst(SegmentIndex) & " - " & _chartParams.CalcRows.RLast(SegmentIndex) & Label
                         End If
                     Else
                         If _chartParams.StageType = 1 Then
                             ' On the third pass this ends in " Stage 3".
-                            XAxisLabel = Label & " Stage " & MinimumRows
+                            XAxisLabel = Label & " Stage " & SegmentIndex
                         Else
                             XAxisLabel = Label
                         End If
@@ -67,13 +67,13 @@ Namespace Charting
                 If DegreesOfFreedom = 2 Then
                     If _chartParams.InputType = 1 Then
                         If (_chartParams.CalcRows.RowKeepMethod = 0) Then
-                            XAxisLabel = "Original Chart " & _chartParams.CalcRows.rFirst(MinimumRows) & " - " & _chartParams.CalcRows.RLast(MinimumRows)
+                            XAxisLabel = "Original Chart " & _chartParams.CalcRows.rFirst(SegmentIndex) & " - " & _chartParams.CalcRows.RLast(SegmentIndex)
                         Else
-                            XAxisLabel = "Original Chart " & _chartParams.CalcRows.rFirst(MinimumRows) & " - " & _chartParams.CalcRows.RLast(MinimumRows) & Label
+                            XAxisLabel = "Original Chart " & _chartParams.CalcRows.rFirst(SegmentIndex) & " - " & _chartParams.CalcRows.RLast(SegmentIndex) & Label
                         End If
                     Else
                         If _chartParams.StageType = 1 Then
-                            XAxisLabel = Label & " Stage " & MinimumRows
+                            XAxisLabel = Label & " Stage " & SegmentIndex
                         Else
                             XAxisLabel = Label
                         End If
@@ -86,8 +86,8 @@ Namespace Charting
                         Dim str(1) As String
                         ' Only the first Ranks(2) ranges get a section. ColumnLabels must
                         ' therefore reach index Ranks(2) or BinCount, whichever is smaller.
-                        If Ranks(2) >= MinimumRows Then
-                            str(1) = ColumnLabels(MinimumRows)
+                        If Ranks(2) >= SegmentIndex Then
+                            str(1) = ColumnLabels(SegmentIndex)
                             ReferenceType.FirstSectionTitle = 1
                             ReportPrinter.WriteSections(1, _messages(131) & XAxisLabel,
                                             131, 132, 7, str, SectionIndex, _messages, _rulers, SectionLists, ReferenceType)
@@ -97,7 +97,7 @@ Namespace Charting
                         PrintRSidePlot()
                     End If
                 End If
-            Next MinimumRows
+            Next SegmentIndex
             ' This runs last so it comes after every WriteSections call above.
             ReportPrinter.BuildSectionNames(TableRows, SectionIndex, SectionLists, _messages)
         End Sub

@@ -48,96 +48,96 @@ Partial Friend NotInheritable Class ChartParameters
         ' DOES GENERAL CALCULATIONS FOR HET CHARTS
 
         'determine the range for the primary and secondary scales
-        AverageValue = -1.7E+308
+        XLimitsMax = -1.7E+308
         ' The maximum starts at the lowest Double and the minimum at the highest, so any finite
-        ' limit lies between them. AverageValue and SkewValue hold the extremes of the mean chart
+        ' limit lies between them. XLimitsMax and XLimitsMin hold the extremes of the mean chart
         ' limits.
-        SkewValue = -AverageValue
-        ResidualSum = -1.7E+308
-        ' ResidualSum and TotalSum are seeded the same way for the range or spread chart limits.
-        TotalSum = -ResidualSum
+        XLimitsMin = -XLimitsMax
+        RLimitsMax = -1.7E+308
+        ' RLimitsMax and RLimitsMin are seeded the same way for the range or spread chart limits.
+        RLimitsMin = -RLimitsMax
 
-        For FontStyle = 1 To _chartParams.obscount
-            If FontStyle Mod 1000 = 0 Then
+        For SubgroupIndex = 1 To _chartParams.obscount
+            If SubgroupIndex Mod 1000 = 0 Then
                 AppHelpers.Tick()
-                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & FontStyle)
+                RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & SubgroupIndex)
             End If
             ' Segment can be stored negative, so its absolute value is used as the row into the
             ' per-segment tables.
-            MinimumRows = Math.Abs(XbarCharts(FontStyle).Segment)
+            SegmentIndex = Math.Abs(XbarCharts(SubgroupIndex).Segment)
             ' Samples with no observations, or with segment 0, keep whatever limits they already
             ' had.
-            If XbarCharts(FontStyle).Count > 0 And MinimumRows > 0 Then
-                ' ScatterScale is the spread of a sample mean, sigma divided by the square root of
+            If XbarCharts(SubgroupIndex).Count > 0 And SegmentIndex > 0 Then
+                ' StatisticSigma is the spread of a sample mean, sigma divided by the square root of
                 ' the sample size. For example, sigma 2 and Count 4 give 1, so PrimaryMult 3 puts
                 ' the limits at mean plus or minus 3.
-                ScatterScale = _sigmaTable(MinimumRows, ReferenceCount) / Math.Sqrt(XbarCharts(FontStyle).Count)
+                StatisticSigma = _sigmaTable(SegmentIndex, ReferenceCount) / Math.Sqrt(XbarCharts(SubgroupIndex).Count)
                 'Get Mean for whole series or by subseries if run stats
                 If _chartParams.FixedMeanInt = 0 Then
-                    _chartParams.Mean(MinimumRows) = ResidualMatrix(MinimumRows, 1)
+                    _chartParams.Mean(SegmentIndex) = ResidualMatrix(SegmentIndex, 1)
                 Else
-                    _chartParams.Mean(MinimumRows) = ResidualMatrix(MinimumRows, 0)
+                    _chartParams.Mean(SegmentIndex) = ResidualMatrix(SegmentIndex, 0)
                 End If
                 If _chartParams.PrimaryFlag = 1 Then
-                    ErrorRate = _chartParams.PrimaryMult * ScatterScale
-                    XbarCharts(FontStyle).XPriLimits.Upper = _chartParams.Mean(MinimumRows) + ErrorRate
-                    XbarCharts(FontStyle).XPriLimits.Lower = _chartParams.Mean(MinimumRows) - ErrorRate
-                    MathHelper.UpdateRange(XbarCharts(FontStyle).XPriLimits.Upper, SkewValue, AverageValue)
-                    MathHelper.UpdateRange(XbarCharts(FontStyle).XPriLimits.Lower, SkewValue, AverageValue)
+                    LimitWidth = _chartParams.PrimaryMult * StatisticSigma
+                    XbarCharts(SubgroupIndex).XPriLimits.Upper = _chartParams.Mean(SegmentIndex) + LimitWidth
+                    XbarCharts(SubgroupIndex).XPriLimits.Lower = _chartParams.Mean(SegmentIndex) - LimitWidth
+                    MathHelper.UpdateRange(XbarCharts(SubgroupIndex).XPriLimits.Upper, XLimitsMin, XLimitsMax)
+                    MathHelper.UpdateRange(XbarCharts(SubgroupIndex).XPriLimits.Lower, XLimitsMin, XLimitsMax)
                 End If
                 If _chartParams.SecondaryFlag = 1 Then
-                    ErrorRate = _chartParams.SecondaryMult * ScatterScale
-                    XbarCharts(FontStyle).XSecLimits.Upper = _chartParams.Mean(MinimumRows) + ErrorRate
-                    XbarCharts(FontStyle).XSecLimits.Lower = _chartParams.Mean(MinimumRows) - ErrorRate
-                    MathHelper.UpdateRange(XbarCharts(FontStyle).XSecLimits.Upper, SkewValue, AverageValue)
-                    MathHelper.UpdateRange(XbarCharts(FontStyle).XSecLimits.Lower, SkewValue, AverageValue)
+                    LimitWidth = _chartParams.SecondaryMult * StatisticSigma
+                    XbarCharts(SubgroupIndex).XSecLimits.Upper = _chartParams.Mean(SegmentIndex) + LimitWidth
+                    XbarCharts(SubgroupIndex).XSecLimits.Lower = _chartParams.Mean(SegmentIndex) - LimitWidth
+                    MathHelper.UpdateRange(XbarCharts(SubgroupIndex).XSecLimits.Upper, XLimitsMin, XLimitsMax)
+                    MathHelper.UpdateRange(XbarCharts(SubgroupIndex).XSecLimits.Lower, XLimitsMin, XLimitsMax)
                 End If
                 If _chartParams.RangeChart = 0 Then
                     ' _chartParams.Mean is overwritten for every sample, first with the mean chart
                     ' centre and then with this one. After the loop it holds the values of the
                     ' last sample in each segment.
-                    _chartParams.Mean(MinimumRows) = CovarianceMatrix(MinimumRows, ReferenceCount)
+                    _chartParams.Mean(SegmentIndex) = CovarianceMatrix(SegmentIndex, ReferenceCount)
                     ' A sample of full size uses the stored constant. Any other size gets a
                     ' constant computed for its own Count.
-                    If XbarCharts(FontStyle).Count = _chartParams.MaxCount Then
+                    If XbarCharts(SubgroupIndex).Count = _chartParams.MaxCount Then
                         Target = _chartParams.ThirdMeanConstant
                     Else
-                        Target = MathHelper2.GetD3Constant(XbarCharts(FontStyle).Count, FittedValues)
+                        Target = MathHelper2.GetD3Constant(XbarCharts(SubgroupIndex).Count, FittedValues)
                     End If
-                    ScatterScale = Target * _sigmaTable(MinimumRows, ReferenceCount)
+                    StatisticSigma = Target * _sigmaTable(SegmentIndex, ReferenceCount)
                 Else
-                    If XbarCharts(FontStyle).Count = _chartParams.MaxCount Then
+                    If XbarCharts(SubgroupIndex).Count = _chartParams.MaxCount Then
                         MaximumY = _chartParams.FirstMeanConstant
                     Else
-                        MarginRight = MathHelper2.NormalizeCount(XbarCharts(FontStyle).Count)
-                        MaximumY = MathHelper2.GetF1Constant(XbarCharts(FontStyle).Count, MarginRight)
+                        MarginRight = MathHelper2.NormalizeCount(XbarCharts(SubgroupIndex).Count)
+                        MaximumY = MathHelper2.GetF1Constant(XbarCharts(SubgroupIndex).Count, MarginRight)
                     End If
-                    _chartParams.Mean(MinimumRows) = _altMeanTable(MinimumRows, ReferenceCount)
-                    ScatterScale = MaximumY * _sigmaTable(MinimumRows, ReferenceCount)
+                    _chartParams.Mean(SegmentIndex) = _altMeanTable(SegmentIndex, ReferenceCount)
+                    StatisticSigma = MaximumY * _sigmaTable(SegmentIndex, ReferenceCount)
                 End If
                 If _chartParams.PrimaryFlag = 1 Then
-                    ErrorRate = _chartParams.PrimaryMult * ScatterScale
-                    XbarCharts(FontStyle).Rprilimits.Upper = _chartParams.Mean(MinimumRows) + ErrorRate
+                    LimitWidth = _chartParams.PrimaryMult * StatisticSigma
+                    XbarCharts(SubgroupIndex).Rprilimits.Upper = _chartParams.Mean(SegmentIndex) + LimitWidth
                     ' A range or standard deviation is never negative, so the lower limit is
-                    ' clamped at 0. For example, mean 1.5 with ErrorRate 2.4 gives 0, not -0.9.
-                    If _chartParams.Mean(MinimumRows) - ErrorRate < 0 Then
-                        XbarCharts(FontStyle).Rprilimits.Lower = 0
+                    ' clamped at 0. For example, mean 1.5 with LimitWidth 2.4 gives 0, not -0.9.
+                    If _chartParams.Mean(SegmentIndex) - LimitWidth < 0 Then
+                        XbarCharts(SubgroupIndex).Rprilimits.Lower = 0
                     Else
-                        XbarCharts(FontStyle).Rprilimits.Lower = _chartParams.Mean(MinimumRows) - ErrorRate
+                        XbarCharts(SubgroupIndex).Rprilimits.Lower = _chartParams.Mean(SegmentIndex) - LimitWidth
                     End If
-                    MathHelper.UpdateRange(XbarCharts(FontStyle).Rprilimits.Upper, TotalSum, ResidualSum)
-                    MathHelper.UpdateRange(XbarCharts(FontStyle).Rprilimits.Lower, TotalSum, ResidualSum)
+                    MathHelper.UpdateRange(XbarCharts(SubgroupIndex).Rprilimits.Upper, RLimitsMin, RLimitsMax)
+                    MathHelper.UpdateRange(XbarCharts(SubgroupIndex).Rprilimits.Lower, RLimitsMin, RLimitsMax)
                 End If
                 If _chartParams.SecondaryFlag = 1 Then
-                    ErrorRate = _chartParams.SecondaryMult * ScatterScale
-                    XbarCharts(FontStyle).RSecLimits.Upper = _chartParams.Mean(MinimumRows) + ErrorRate
-                    If _chartParams.Mean(MinimumRows) - ErrorRate < 0 Then
-                        XbarCharts(FontStyle).RSecLimits.Lower = 0
+                    LimitWidth = _chartParams.SecondaryMult * StatisticSigma
+                    XbarCharts(SubgroupIndex).RSecLimits.Upper = _chartParams.Mean(SegmentIndex) + LimitWidth
+                    If _chartParams.Mean(SegmentIndex) - LimitWidth < 0 Then
+                        XbarCharts(SubgroupIndex).RSecLimits.Lower = 0
                     Else
-                        XbarCharts(FontStyle).RSecLimits.Lower = _chartParams.Mean(MinimumRows) - ErrorRate
+                        XbarCharts(SubgroupIndex).RSecLimits.Lower = _chartParams.Mean(SegmentIndex) - LimitWidth
                     End If
-                    MathHelper.UpdateRange(XbarCharts(FontStyle).RSecLimits.Upper, TotalSum, ResidualSum)
-                    MathHelper.UpdateRange(XbarCharts(FontStyle).RSecLimits.Lower, TotalSum, ResidualSum)
+                    MathHelper.UpdateRange(XbarCharts(SubgroupIndex).RSecLimits.Upper, RLimitsMin, RLimitsMax)
+                    MathHelper.UpdateRange(XbarCharts(SubgroupIndex).RSecLimits.Lower, RLimitsMin, RLimitsMax)
                 End If
             End If
         Next
@@ -162,7 +162,7 @@ Partial Friend NotInheritable Class ChartParameters
         End If
 
         '  Cycle through each segment.
-        For MinimumRows = 1 To BinCount
+        For SegmentIndex = 1 To BinCount
             ' The moving average state is cleared per segment, so values from one segment never
             ' feed the next.
             _chartParams.EwmaFirstFlag = 0
@@ -171,31 +171,31 @@ Partial Friend NotInheritable Class ChartParameters
             _chartParams.Nma = 0
 
             ' Cycle through each sample in segment
-            For FontStyle = 1 To _chartParams.obscount
-                If FontStyle Mod 1000 = 0 Then
+            For SubgroupIndex = 1 To _chartParams.obscount
+                If SubgroupIndex Mod 1000 = 0 Then
                     AppHelpers.Tick()
-                    RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & FontStyle)
+                    RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & SubgroupIndex)
                 End If
 
                 ' Every segment pass scans all samples, so the work grows as BinCount times
                 ' obscount.
-                If MinimumRows = Math.Abs(XbarCharts(FontStyle).Segment) Then
+                If SegmentIndex = Math.Abs(XbarCharts(SubgroupIndex).Segment) Then
                     'Call routine to check zones, output text within the routine
-                    ControlChartHelpers.EvaluateRunRules(MinimumRows, FontStyle, ReferenceCount, _chartParams, ResidualMatrix, _sigmaTable, CovarianceMatrix, _altMeanTable, XbarCharts, Ordering, _panel)
+                    ControlChartHelpers.EvaluateRunRules(SegmentIndex, SubgroupIndex, ReferenceCount, _chartParams, ResidualMatrix, _sigmaTable, CovarianceMatrix, _altMeanTable, XbarCharts, Ordering, _panel)
                     ' Ordering is scanned from rule 1 upward, and the first rule that fired is the
                     ' one recorded. When runs are off, only rule 1 is examined.
                     For SortKey = 1 To SectionCount
                         If Ordering(SortKey) <> 0 Then
                             If _chartParams.ChartType = 1 Then
-                                XbarCharts(FontStyle).Xruns = SortKey
+                                XbarCharts(SubgroupIndex).Xruns = SortKey
                             Else
-                                XbarCharts(FontStyle).Rruns = SortKey
+                                XbarCharts(SubgroupIndex).Rruns = SortKey
                             End If
                             Exit For
                         End If
                     Next
                     ' A sample adds at most one exception, however many rules it breaks.
-                    If XbarCharts(FontStyle).Rruns <> 0 Then
+                    If XbarCharts(SubgroupIndex).Rruns <> 0 Then
                         _chartParams.NumExceptions = _chartParams.NumExceptions + 1
                     End If
                 End If

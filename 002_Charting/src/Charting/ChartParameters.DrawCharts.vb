@@ -29,25 +29,25 @@ Namespace Charting
           AllLines(LineCount).Reset(1)
         Next
 
-        ' FontStyle is a class field used as the subgroup counter. After the loop it is left at
+        ' SubgroupIndex is a class field used as the subgroup counter. After the loop it is left at
         ' obscount+1.
-        For FontStyle = 1 To _chartParams.obscount
-          For I = 1 To XbarCharts(FontStyle).NumRawData
-            AxisLayoutModule.AddPoint(FontStyle, XbarCharts(FontStyle).RawData(I), AllLines(0).Groups(1))
+        For SubgroupIndex = 1 To _chartParams.obscount
+          For I = 1 To XbarCharts(SubgroupIndex).NumRawData
+            AxisLayoutModule.AddPoint(SubgroupIndex, XbarCharts(SubgroupIndex).RawData(I), AllLines(0).Groups(1))
           Next
           If _chartParams.PrimaryFlag = 0 Then
-            AxisLayoutModule.AddLimitLine(FontStyle, XbarCharts(FontStyle).xbar, -1.7E+308, -1.7E+308, True, AllLines(1).Groups(1), XbarCharts(FontStyle).Xruns, GroupNames(FontStyle), VariableNames(FontStyle))
+            AxisLayoutModule.AddLimitLine(SubgroupIndex, XbarCharts(SubgroupIndex).xbar, -1.7E+308, -1.7E+308, True, AllLines(1).Groups(1), XbarCharts(SubgroupIndex).Xruns, GroupNames(SubgroupIndex), VariableNames(SubgroupIndex))
           Else
             ' Points are flagged only when strictly above Upper or below Lower. A value equal to a
             ' limit is not flagged.
-            AxisLayoutModule.AddLimitLine(FontStyle, XbarCharts(FontStyle).xbar, -1.7E+308, -1.7E+308, XbarCharts(FontStyle).xbar > _
-            XbarCharts(FontStyle).XPriLimits.Upper Or XbarCharts(FontStyle).xbar < XbarCharts(FontStyle).XPriLimits.Lower, AllLines(1).Groups(1), XbarCharts(FontStyle).Xruns, GroupNames(FontStyle), VariableNames(FontStyle))
+            AxisLayoutModule.AddLimitLine(SubgroupIndex, XbarCharts(SubgroupIndex).xbar, -1.7E+308, -1.7E+308, XbarCharts(SubgroupIndex).xbar > _
+            XbarCharts(SubgroupIndex).XPriLimits.Upper Or XbarCharts(SubgroupIndex).xbar < XbarCharts(SubgroupIndex).XPriLimits.Lower, AllLines(1).Groups(1), XbarCharts(SubgroupIndex).Xruns, GroupNames(SubgroupIndex), VariableNames(SubgroupIndex))
           End If
           If _chartParams.PrimaryFlag Then
-            AxisLayoutModule.AddPoint(FontStyle, XbarCharts(FontStyle).XPriLimits.Lower, XbarCharts(FontStyle).XPriLimits.Upper, AllLines(4).Groups(1))
+            AxisLayoutModule.AddPoint(SubgroupIndex, XbarCharts(SubgroupIndex).XPriLimits.Lower, XbarCharts(SubgroupIndex).XPriLimits.Upper, AllLines(4).Groups(1))
           End If
           If _chartParams.SecondaryFlag Then
-            AxisLayoutModule.AddPoint(FontStyle, XbarCharts(FontStyle).XSecLimits.Lower, XbarCharts(FontStyle).XSecLimits.Upper, AllLines(5).Groups(1))
+            AxisLayoutModule.AddPoint(SubgroupIndex, XbarCharts(SubgroupIndex).XSecLimits.Lower, XbarCharts(SubgroupIndex).XSecLimits.Upper, AllLines(5).Groups(1))
           End If
           Dim LineOrder As Integer
           LineKind = AxisLayoutModule.LineLabelKind.First
@@ -60,21 +60,21 @@ Namespace Charting
             If _chartParams.PrimaryMult > 0.0 Then
               ' Math.Abs keeps the segment index non-negative whatever sign Segment carries.
               ' XCenter, axbar and bxbar are all indexed this way.
-              Incr = (XbarCharts(FontStyle).XPriLimits.Upper - _chartParams.XCenter(System.Math.Abs(XbarCharts(FontStyle).Segment))) / _chartParams.PrimaryMult
+              Incr = (XbarCharts(SubgroupIndex).XPriLimits.Upper - _chartParams.XCenter(System.Math.Abs(XbarCharts(SubgroupIndex).Segment))) / _chartParams.PrimaryMult
             Else
               Incr = 0.0
             End If
             ' Zone lines split the centre-to-upper-limit distance into PrimaryMult steps. With
             ' centre 10, upper limit 13 and PrimaryMult 3, Incr is 1, and the pairs are 7/13, then
             ' 8/12, then 9/11.
-            Tmp2 = _chartParams.XCenter(System.Math.Abs(XbarCharts(FontStyle).Segment)) + Incr * LineOrder
-            Tmp1 = _chartParams.XCenter(System.Math.Abs(XbarCharts(FontStyle).Segment)) + Incr * -LineOrder
-            AxisLayoutModule.AddPoint(FontStyle, Tmp1, Tmp2, AllLines(LineKind).Groups(1))
+            Tmp2 = _chartParams.XCenter(System.Math.Abs(XbarCharts(SubgroupIndex).Segment)) + Incr * LineOrder
+            Tmp1 = _chartParams.XCenter(System.Math.Abs(XbarCharts(SubgroupIndex).Segment)) + Incr * -LineOrder
+            AxisLayoutModule.AddPoint(SubgroupIndex, Tmp1, Tmp2, AllLines(LineKind).Groups(1))
             LineKind += 1
           Next
-          AxisLayoutModule.AddPoint(FontStyle, _chartParams.XCenter(System.Math.Abs(XbarCharts(FontStyle).Segment)), AllLines(2).Groups(1))
+          AxisLayoutModule.AddPoint(SubgroupIndex, _chartParams.XCenter(System.Math.Abs(XbarCharts(SubgroupIndex).Segment)), AllLines(2).Groups(1))
 
-        Next FontStyle
+        Next SubgroupIndex
 
         ' CategoryCount and FillStyle hold the first and last row fed to the trend formula. A
         ' method outside 0–5 leaves their earlier values in place.
@@ -186,29 +186,29 @@ Namespace Charting
             i2 = 2
           End If
         End If
-        For FontStyle = i2 To _chartParams.obscount
+        For SubgroupIndex = i2 To _chartParams.obscount
           ' RangeChart 0 plots the range and any other value plots the SD. Both use the same
           ' Rprilimits and Rruns.
           If _chartParams.RangeChart = 0 Then
             If _chartParams.PrimaryFlag = 0 Then
-              AxisLayoutModule.AddLimitLine(FontStyle, XbarCharts(FontStyle).Range, -1.7E+308, -1.7E+308, True, AllLines(1).Groups(1), XbarCharts(FontStyle).Rruns, GroupNames(FontStyle), VariableNames(FontStyle))
+              AxisLayoutModule.AddLimitLine(SubgroupIndex, XbarCharts(SubgroupIndex).Range, -1.7E+308, -1.7E+308, True, AllLines(1).Groups(1), XbarCharts(SubgroupIndex).Rruns, GroupNames(SubgroupIndex), VariableNames(SubgroupIndex))
             Else
-              AxisLayoutModule.AddLimitLine(FontStyle, XbarCharts(FontStyle).Range, -1.7E+308, -1.7E+308, XbarCharts(FontStyle).Range > _
-               XbarCharts(FontStyle).Rprilimits.Upper Or XbarCharts(FontStyle).Range < XbarCharts(FontStyle).Rprilimits.Lower, AllLines(1).Groups(1), XbarCharts(FontStyle).Rruns, GroupNames(FontStyle), VariableNames(FontStyle))
+              AxisLayoutModule.AddLimitLine(SubgroupIndex, XbarCharts(SubgroupIndex).Range, -1.7E+308, -1.7E+308, XbarCharts(SubgroupIndex).Range > _
+               XbarCharts(SubgroupIndex).Rprilimits.Upper Or XbarCharts(SubgroupIndex).Range < XbarCharts(SubgroupIndex).Rprilimits.Lower, AllLines(1).Groups(1), XbarCharts(SubgroupIndex).Rruns, GroupNames(SubgroupIndex), VariableNames(SubgroupIndex))
             End If
           Else
             If _chartParams.PrimaryFlag = 0 Then
-              AxisLayoutModule.AddLimitLine(FontStyle, XbarCharts(FontStyle).StandardDeviation, -1.7E+308, -1.7E+308, True, AllLines(1).Groups(1), XbarCharts(FontStyle).Rruns, GroupNames(FontStyle), VariableNames(FontStyle))
+              AxisLayoutModule.AddLimitLine(SubgroupIndex, XbarCharts(SubgroupIndex).StandardDeviation, -1.7E+308, -1.7E+308, True, AllLines(1).Groups(1), XbarCharts(SubgroupIndex).Rruns, GroupNames(SubgroupIndex), VariableNames(SubgroupIndex))
             Else
-              AxisLayoutModule.AddLimitLine(FontStyle, XbarCharts(FontStyle).StandardDeviation, -1.7E+308, -1.7E+308, XbarCharts(FontStyle).StandardDeviation > _
-               XbarCharts(FontStyle).Rprilimits.Upper Or XbarCharts(FontStyle).StandardDeviation < XbarCharts(FontStyle).Rprilimits.Lower, AllLines(1).Groups(1), XbarCharts(FontStyle).Rruns, GroupNames(FontStyle), VariableNames(FontStyle))
+              AxisLayoutModule.AddLimitLine(SubgroupIndex, XbarCharts(SubgroupIndex).StandardDeviation, -1.7E+308, -1.7E+308, XbarCharts(SubgroupIndex).StandardDeviation > _
+               XbarCharts(SubgroupIndex).Rprilimits.Upper Or XbarCharts(SubgroupIndex).StandardDeviation < XbarCharts(SubgroupIndex).Rprilimits.Lower, AllLines(1).Groups(1), XbarCharts(SubgroupIndex).Rruns, GroupNames(SubgroupIndex), VariableNames(SubgroupIndex))
             End If
           End If
           If _chartParams.PrimaryFlag Then
-            AxisLayoutModule.AddPoint(FontStyle, XbarCharts(FontStyle).Rprilimits.Lower, XbarCharts(FontStyle).Rprilimits.Upper, AllLines(4).Groups(1))
+            AxisLayoutModule.AddPoint(SubgroupIndex, XbarCharts(SubgroupIndex).Rprilimits.Lower, XbarCharts(SubgroupIndex).Rprilimits.Upper, AllLines(4).Groups(1))
           End If
           If _chartParams.SecondaryFlag Then
-            AxisLayoutModule.AddPoint(FontStyle, XbarCharts(FontStyle).RSecLimits.Lower, XbarCharts(FontStyle).RSecLimits.Upper, AllLines(5).Groups(1))
+            AxisLayoutModule.AddPoint(SubgroupIndex, XbarCharts(SubgroupIndex).RSecLimits.Lower, XbarCharts(SubgroupIndex).RSecLimits.Upper, AllLines(5).Groups(1))
           End If
           Dim LineOrder As Integer
           LineKind = AxisLayoutModule.LineLabelKind.First
@@ -216,20 +216,20 @@ Namespace Charting
             Dim Incr As Double
             Dim Tmp1, Tmp2 As Double
             If _chartParams.PrimaryMult > 0.0 Then
-              Incr = (XbarCharts(FontStyle).Rprilimits.Upper - _chartParams.rcenter(XbarCharts(FontStyle).Segment)) / _chartParams.PrimaryMult
+              Incr = (XbarCharts(SubgroupIndex).Rprilimits.Upper - _chartParams.rcenter(XbarCharts(SubgroupIndex).Segment)) / _chartParams.PrimaryMult
             Else
               Incr = 0.0
             End If
             ' As on the average chart, the first LineKind slot gets the widest pair. When
             ' PrimaryMult is not positive, all three pairs collapse onto the centre.
-            Tmp2 = MathHelper.ScaleValue(_chartParams.rcenter(XbarCharts(FontStyle).Segment) + Incr * LineOrder, 0.0)
-            Tmp1 = MathHelper.ScaleValue(_chartParams.rcenter(XbarCharts(FontStyle).Segment) + Incr * -LineOrder, 0.0)
-            AxisLayoutModule.AddPoint(FontStyle, Tmp1, Tmp2, AllLines(LineKind).Groups(1))
+            Tmp2 = MathHelper.ScaleValue(_chartParams.rcenter(XbarCharts(SubgroupIndex).Segment) + Incr * LineOrder, 0.0)
+            Tmp1 = MathHelper.ScaleValue(_chartParams.rcenter(XbarCharts(SubgroupIndex).Segment) + Incr * -LineOrder, 0.0)
+            AxisLayoutModule.AddPoint(SubgroupIndex, Tmp1, Tmp2, AllLines(LineKind).Groups(1))
             LineKind += 1
           Next
-          AxisLayoutModule.AddPoint(FontStyle, _chartParams.rcenter(XbarCharts(FontStyle).Segment), AllLines(2).Groups(1))
+          AxisLayoutModule.AddPoint(SubgroupIndex, _chartParams.rcenter(XbarCharts(SubgroupIndex).Segment), AllLines(2).Groups(1))
 
-        Next FontStyle
+        Next SubgroupIndex
 
         Select Case _chartParams.CalcRows.Method
           Case 0

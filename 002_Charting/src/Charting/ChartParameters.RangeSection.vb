@@ -3,7 +3,7 @@ Namespace Charting
 
         ''' <summary>
         ''' Writes the control-limit section of the report: sample counts, estimates, limits, means
-        ''' and notes. Every value comes from row MinimumRows of its table, so that index must be
+        ''' and notes. Every value comes from row SegmentIndex of its table, so that index must be
         ''' valid in all of them.
         ''' </summary>
         Private Sub BuildRangeSection()
@@ -14,12 +14,12 @@ Namespace Charting
                 ' ConfidenceLevel receives the low value and PValue the high value of the selected
                 ' pair. Both are printed side by side in the limits table further down, with
                 ' Footnote as that row's label.
-                ConfidenceLevel = _chartParams.rbarLow(MinimumRows)
-                PValue = _chartParams.rbarUp(MinimumRows)
+                ConfidenceLevel = _chartParams.rbarLow(SegmentIndex)
+                PValue = _chartParams.rbarUp(SegmentIndex)
             Else
                 Footnote = StringTable2.GetText(413402)
-                ConfidenceLevel = _chartParams.sbarLow(MinimumRows)
-                PValue = _chartParams.sbarUp(MinimumRows)
+                ConfidenceLevel = _chartParams.sbarLow(SegmentIndex)
+                PValue = _chartParams.sbarUp(SegmentIndex)
             End If
             ' A negative lower limit is raised to zero because a range or standard deviation
             ' cannot be below zero. For example, -0.42 is printed as 0, and the upper limit is
@@ -44,7 +44,7 @@ Namespace Charting
             Call ReportPrinter.ApplyTabsToSelection(_rulers(2), ReferenceType)
 
             Call ReportPrinter.SetPosition(ReferenceType, 0, 0)
-            Call ReportPrinter.WriteCell(StringTable2.GetText(874858), 0, CumulativeCounts(MinimumRows), Iterations, ReferenceType)
+            Call ReportPrinter.WriteCell(StringTable2.GetText(874858), 0, CumulativeCounts(SegmentIndex), Iterations, ReferenceType)
             Call ReportPrinter.Commit(ReferenceType)
 
             Call ReportPrinter.ApplyTabsToSelection(_rulers(10), ReferenceType)
@@ -58,22 +58,22 @@ Namespace Charting
             Select Case ReferenceGroup
                 Case 0
                     If ReferenceCount = 2 Then
-                        Call ReportPrinter.WriteCell(StringTable2.GetText(875185), 0, CovarianceMatrix(MinimumRows, 1), Iterations, ReferenceType)
+                        Call ReportPrinter.WriteCell(StringTable2.GetText(875185), 0, CovarianceMatrix(SegmentIndex, 1), Iterations, ReferenceType)
                     Else
-                        Call ReportPrinter.WriteCell(StringTable2.GetText(875196), 0, _altMeanTable(MinimumRows, 3), Iterations, ReferenceType)
+                        Call ReportPrinter.WriteCell(StringTable2.GetText(875196), 0, _altMeanTable(SegmentIndex, 3), Iterations, ReferenceType)
                     End If
                 Case 1
                     If _chartParams.RangeChart = 0 Then
-                        Call ReportPrinter.WriteCell(StringTable2.GetText(875185), 0, CovarianceMatrix(MinimumRows, 1), Iterations, ReferenceType)
+                        Call ReportPrinter.WriteCell(StringTable2.GetText(875185), 0, CovarianceMatrix(SegmentIndex, 1), Iterations, ReferenceType)
                     Else
-                        Call ReportPrinter.WriteCell(StringTable2.GetText(972236), 0, _altMeanTable(MinimumRows, 1), Iterations, ReferenceType)
+                        Call ReportPrinter.WriteCell(StringTable2.GetText(972236), 0, _altMeanTable(SegmentIndex, 1), Iterations, ReferenceType)
                     End If
                 Case Else
-                    Call ReportPrinter.WriteCell(StringTable2.GetText(972283), 0, _sigmaTable(MinimumRows, 0), Iterations, ReferenceType)
+                    Call ReportPrinter.WriteCell(StringTable2.GetText(972283), 0, _sigmaTable(SegmentIndex, 0), Iterations, ReferenceType)
                     If _chartParams.RangeChart = 0 Then
-                        Call ReportPrinter.WriteCell(StringTable2.GetText(972342), 0, CovarianceMatrix(MinimumRows, 0), Iterations, ReferenceType)
+                        Call ReportPrinter.WriteCell(StringTable2.GetText(972342), 0, CovarianceMatrix(SegmentIndex, 0), Iterations, ReferenceType)
                     Else
-                        Call ReportPrinter.WriteCell(StringTable2.GetText(972381), 0, _altMeanTable(MinimumRows, 0), Iterations, ReferenceType)
+                        Call ReportPrinter.WriteCell(StringTable2.GetText(972381), 0, _altMeanTable(SegmentIndex, 0), Iterations, ReferenceType)
                     End If
             End Select
             Call ReportPrinter.Commit(ReferenceType)
@@ -86,7 +86,7 @@ Namespace Charting
             Call ReportPrinter.ApplyTabsToSelection(_rulers(9), ReferenceType)
 
             Call ReportPrinter.SetPosition(ReferenceType, 0, 0)
-            Call ReportPrinter.WriteCell(StringTable2.GetText(1132165) & BinIndices(MinimumRows) & StringTable2.GetText(172067), 0, ReferenceType)
+            Call ReportPrinter.WriteCell(StringTable2.GetText(1132165) & BinIndices(SegmentIndex) & StringTable2.GetText(172067), 0, ReferenceType)
 
             Call ReportPrinter.SetPosition(ReferenceType, 1, 1)
             Call ReportPrinter.Commit(ReferenceType)
@@ -123,22 +123,22 @@ Namespace Charting
                 FileName = ""
             End If
             ' Each row pairs a column of CovarianceMatrix or _altMeanTable with the same column of
-            ' _sigmaTable. All values come from row MinimumRows.
-            Call ReportPrinter.WriteCell(StringTable2.GetText(820417) & FileName, 0, CovarianceMatrix(MinimumRows, 2), Iterations, _sigmaTable(MinimumRows, 2), Iterations, ReferenceType)
+            ' _sigmaTable. All values come from row SegmentIndex.
+            Call ReportPrinter.WriteCell(StringTable2.GetText(820417) & FileName, 0, CovarianceMatrix(SegmentIndex, 2), Iterations, _sigmaTable(SegmentIndex, 2), Iterations, ReferenceType)
 
             If ReferenceCount = 3 Then
                 FileName = StringTable2.GetText(181313)
             Else
                 FileName = ""
             End If
-            Call ReportPrinter.WriteCell(StringTable2.GetText(820446) & FileName, 0, _altMeanTable(MinimumRows, 3), Iterations, _sigmaTable(MinimumRows, 3), Iterations, ReferenceType)
+            Call ReportPrinter.WriteCell(StringTable2.GetText(820446) & FileName, 0, _altMeanTable(SegmentIndex, 3), Iterations, _sigmaTable(SegmentIndex, 3), Iterations, ReferenceType)
 
             If ReferenceCount = 1 Then
                 FileName = StringTable2.GetText(181313)
             Else
                 FileName = ""
             End If
-            Call ReportPrinter.WriteCell(StringTable2.GetText(820501) & FileName, 0, _altMeanTable(MinimumRows, 1), Iterations, _sigmaTable(MinimumRows, 1), Iterations, ReferenceType)
+            Call ReportPrinter.WriteCell(StringTable2.GetText(820501) & FileName, 0, _altMeanTable(SegmentIndex, 1), Iterations, _sigmaTable(SegmentIndex, 1), Iterations, ReferenceType)
             Call ReportPrinter.Commit(ReferenceType)
 
             ' Only groups 2 and 3 add this extra table. Those groups also took the Case Else
@@ -151,7 +151,7 @@ Namespace Charting
                 Call ReportPrinter.WriteCell(StringTable2.GetText(972594), 0, StringTable2.GetText(875185) & FileName, 0, StringTable2.GetText(875196) & FileName, 0, ReferenceType)
 
                 Call ReportPrinter.SetPosition(ReferenceType, 0, 0)
-                Call ReportPrinter.WriteCell(_sigmaTable(MinimumRows, 0), Iterations, CovarianceMatrix(MinimumRows, 0), Iterations, _altMeanTable(MinimumRows, 0), Iterations, ReferenceType)
+                Call ReportPrinter.WriteCell(_sigmaTable(SegmentIndex, 0), Iterations, CovarianceMatrix(SegmentIndex, 0), Iterations, _altMeanTable(SegmentIndex, 0), Iterations, ReferenceType)
                 Call ReportPrinter.Commit(ReferenceType)
             End If
 

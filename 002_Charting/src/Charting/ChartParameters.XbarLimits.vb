@@ -13,16 +13,16 @@ Partial Friend NotInheritable Class ChartParameters
     ''' </summary>
     Private Sub ComputeXbarLimits()
         ' The loop variable is a field, so it is left at BinCount + 1 once the loop ends.
-        For MinimumRows = 1 To BinCount
+        For SegmentIndex = 1 To BinCount
             If _chartParams.RangeChart = 0 Then
                 LimitLow = _chartParams.ThirdMeanConstant
                 Slope = Correlation
-                LimitHigh = MathHelper2.AnnXSigmaPrimary(_chartParams.mincount(MinimumRows), FittedValues)
-                Variance = MathHelper2.AnnXSigmaSecondary(_chartParams.mincount(MinimumRows), SampleValues)
+                LimitHigh = MathHelper2.AnnXSigmaPrimary(_chartParams.mincount(SegmentIndex), FittedValues)
+                Variance = MathHelper2.AnnXSigmaSecondary(_chartParams.mincount(SegmentIndex), SampleValues)
                 Residual = MathHelper.ScaleValue(Slope, Variance)
-                Tolerance = CovarianceMatrix(MinimumRows, ReferenceCount)
-                Depth = LimitLow * _sigmaTable(MinimumRows, ReferenceCount)
-                Density = LimitHigh * _sigmaTable(MinimumRows, ReferenceCount)
+                Tolerance = CovarianceMatrix(SegmentIndex, ReferenceCount)
+                Depth = LimitLow * _sigmaTable(SegmentIndex, ReferenceCount)
+                Density = LimitHigh * _sigmaTable(SegmentIndex, ReferenceCount)
                 Height = MathHelper.ScaleValue(Depth, Density)
                 ' MidValue and EndValue hold the display range as it was before this subgroup
                 ' widens it.
@@ -31,21 +31,21 @@ Partial Friend NotInheritable Class ChartParameters
             Else
                 UpperLimit = AxisStep
                 Spacing = _chartParams.FirstMeanConstant
-                MarginLeft = MathHelper2.QCFirstStageGSigma(_chartParams.mincount(MinimumRows))
-                Width = MathHelper2.AnnSSigmaPrimary(_chartParams.mincount(MinimumRows), MarginLeft)
+                MarginLeft = MathHelper2.QCFirstStageGSigma(_chartParams.mincount(SegmentIndex))
+                Width = MathHelper2.AnnSSigmaPrimary(_chartParams.mincount(SegmentIndex), MarginLeft)
                 MarginRight = MathHelper.ScaleValue(UpperLimit, MarginLeft)
                 MaximumY = MathHelper.ScaleValue(Spacing, Width)
-                Tolerance = _altMeanTable(MinimumRows, ReferenceCount)
-                Depth = Spacing * _sigmaTable(MinimumRows, ReferenceCount)
-                Density = Width * _sigmaTable(MinimumRows, ReferenceCount)
+                Tolerance = _altMeanTable(SegmentIndex, ReferenceCount)
+                Depth = Spacing * _sigmaTable(SegmentIndex, ReferenceCount)
+                Density = Width * _sigmaTable(SegmentIndex, ReferenceCount)
                 Height = MathHelper.ScaleValue(Depth, Density)
                 MidValue = Inertia
                 EndValue = Exponent
             End If
 
             ' The centre and sigma are stored even when both limit bands are switched off.
-            _chartParams.rcenter(MinimumRows) = Tolerance
-            _chartParams.rsigma(MinimumRows) = Height
+            _chartParams.rcenter(SegmentIndex) = Tolerance
+            _chartParams.rsigma(SegmentIndex) = Height
 
             ' A zero PrimaryMult skips the primary limits, so the stored limit arrays for this
             ' subgroup keep their earlier values.
@@ -66,10 +66,10 @@ Partial Friend NotInheritable Class ChartParameters
                     If LowerControlLimit > Mean Then
                         LowerControlLimit = Mean
                     End If
-                    _chartParams.rbarLow(MinimumRows) = Mean
-                    _chartParams.rbarUp(MinimumRows) = Range
-                    _chartParams.sbarLow(MinimumRows) = 0
-                    _chartParams.sbarUp(MinimumRows) = 0
+                    _chartParams.rbarLow(SegmentIndex) = Mean
+                    _chartParams.rbarUp(SegmentIndex) = Range
+                    _chartParams.sbarLow(SegmentIndex) = 0
+                    _chartParams.sbarUp(SegmentIndex) = 0
                 Else
                     If Exponent < Range Then
                         Exponent = Range
@@ -77,10 +77,10 @@ Partial Friend NotInheritable Class ChartParameters
                     If Inertia > Mean Then
                         Inertia = Mean
                     End If
-                    _chartParams.rbarLow(MinimumRows) = 0
-                    _chartParams.rbarUp(MinimumRows) = 0
-                    _chartParams.sbarLow(MinimumRows) = Mean
-                    _chartParams.sbarUp(MinimumRows) = Range
+                    _chartParams.rbarLow(SegmentIndex) = 0
+                    _chartParams.rbarUp(SegmentIndex) = 0
+                    _chartParams.sbarLow(SegmentIndex) = Mean
+                    _chartParams.sbarUp(SegmentIndex) = Range
                 End If
             End If
 
@@ -109,7 +109,7 @@ Partial Friend NotInheritable Class ChartParameters
                 End If
             End If
 
-            ControlChartHelpers.ComputeRegressionLine(MinimumRows, _chartParams.obscount, _chartParams.ChartType, _chartParams.RangeChart, XbarCharts, _chartParams.arbar(MinimumRows), _chartParams.brbar(MinimumRows), _panel)
+            ControlChartHelpers.ComputeRegressionLine(SegmentIndex, _chartParams.obscount, _chartParams.ChartType, _chartParams.RangeChart, XbarCharts, _chartParams.arbar(SegmentIndex), _chartParams.brbar(SegmentIndex), _panel)
             AppHelpers.Tick()
         Next
     End Sub
@@ -133,22 +133,22 @@ Partial Friend NotInheritable Class ChartParameters
         ' Stored sigmas divide by the square root of MaxCount. For example, a table sigma of 2
         ' with MaxCount 4 gives 1. A MaxCount of 0 makes this Infinity or NaN.
         ScatterRadius = Math.Sqrt(_chartParams.MaxCount)
-        For MinimumRows = 1 To BinCount
+        For SegmentIndex = 1 To BinCount
             ' A nonzero FixedMeanInt takes the centre from column 0, otherwise from column 1.
             If _chartParams.FixedMeanInt <> 0 Then
-                Tolerance = ResidualMatrix(MinimumRows, 0)
+                Tolerance = ResidualMatrix(SegmentIndex, 0)
             Else
-                Tolerance = ResidualMatrix(MinimumRows, 1)
+                Tolerance = ResidualMatrix(SegmentIndex, 1)
             End If
-            _chartParams.XCenter(MinimumRows) = Tolerance
-            _chartParams.XSigma(MinimumRows) = _sigmaTable(MinimumRows, ReferenceCount) / ScatterRadius
+            _chartParams.XCenter(SegmentIndex) = Tolerance
+            _chartParams.XSigma(SegmentIndex) = _sigmaTable(SegmentIndex, ReferenceCount) / ScatterRadius
             If _chartParams.PrimaryMult <> 0 Then
-                _chartParams.xbarUp(MinimumRows) = Tolerance + _chartParams.PrimaryMult * _chartParams.XSigma(MinimumRows)
-                _chartParams.xbarLow(MinimumRows) = Tolerance - _chartParams.PrimaryMult * _chartParams.XSigma(MinimumRows)
+                _chartParams.xbarUp(SegmentIndex) = Tolerance + _chartParams.PrimaryMult * _chartParams.XSigma(SegmentIndex)
+                _chartParams.xbarLow(SegmentIndex) = Tolerance - _chartParams.PrimaryMult * _chartParams.XSigma(SegmentIndex)
                 ' The display edge uses this subgroup's mincount rather than MaxCount. Smaller
                 ' subgroups therefore widen the range past the stored limits. For example, sigma
                 ' 2, mincount 1 and PrimaryMult 3 widen by 6, while the stored band is only 3.
-                Kurtosis = _chartParams.PrimaryMult * _sigmaTable(MinimumRows, ReferenceCount) / Math.Sqrt(_chartParams.mincount(MinimumRows))
+                Kurtosis = _chartParams.PrimaryMult * _sigmaTable(SegmentIndex, ReferenceCount) / Math.Sqrt(_chartParams.mincount(SegmentIndex))
                 If AxisOrigin < Tolerance + Kurtosis Then
                     AxisOrigin = Tolerance + Kurtosis
                 End If
@@ -157,9 +157,9 @@ Partial Friend NotInheritable Class ChartParameters
                 End If
             End If
             If _chartParams.SecondaryFlag <> 0 Then
-                KernelScale = Tolerance + _chartParams.SecondaryMult * _chartParams.XSigma(MinimumRows)
-                KernelOffset = Tolerance - _chartParams.SecondaryMult * _chartParams.XSigma(MinimumRows)
-                Kurtosis = _chartParams.SecondaryMult * _sigmaTable(MinimumRows, ReferenceCount) / Math.Sqrt(_chartParams.mincount(MinimumRows))
+                KernelScale = Tolerance + _chartParams.SecondaryMult * _chartParams.XSigma(SegmentIndex)
+                KernelOffset = Tolerance - _chartParams.SecondaryMult * _chartParams.XSigma(SegmentIndex)
+                Kurtosis = _chartParams.SecondaryMult * _sigmaTable(SegmentIndex, ReferenceCount) / Math.Sqrt(_chartParams.mincount(SegmentIndex))
                 If AxisOrigin < Tolerance + Kurtosis Then
                     AxisOrigin = Tolerance + Kurtosis
                 End If
@@ -167,7 +167,7 @@ Partial Friend NotInheritable Class ChartParameters
                     AxisLength = Tolerance - Kurtosis
                 End If
             End If
-            ControlChartHelpers.ComputeRegressionLine(MinimumRows, _chartParams.obscount, _chartParams.ChartType, _chartParams.RangeChart, XbarCharts, _chartParams.axbar(MinimumRows), _chartParams.bxbar(MinimumRows), _panel)
+            ControlChartHelpers.ComputeRegressionLine(SegmentIndex, _chartParams.obscount, _chartParams.ChartType, _chartParams.RangeChart, XbarCharts, _chartParams.axbar(SegmentIndex), _chartParams.bxbar(SegmentIndex), _panel)
         Next
     End Sub
 End Class

@@ -95,7 +95,7 @@ Partial Friend NotInheritable Class ChartParameters
     Private SelectedIndices() As Integer ' column values
     Private MarkerStyle As Integer ' row values
     Private LineStyle As Integer ' position in original arrays of variables 
-    Private FontStyle As Integer 'number of variables
+    Private SubgroupIndex As Integer
     Private ColorIndex As Integer 'count
     Private FillStyle As Integer 'count
     Private AxisIndex As Integer 'count
@@ -232,8 +232,8 @@ Partial Friend NotInheritable Class ChartParameters
     Private CorrelationMatrix(,) As Double 'xx matrix
     Private RegressionCoefficient As Double 'value
     Private DesignMatrix(,) As Double 'xx matrix
-    Private ResidualSum As Double 'value
-    Private TotalSum As Double 'value
+    Private RLimitsMax As Double
+    Private RLimitsMin As Double
     Private DataStartRow As Integer 'count
     Private RangeLower As Double 'X value for curve
     Private RangeCount As Integer 'count
@@ -260,13 +260,13 @@ Partial Friend NotInheritable Class ChartParameters
     Private KernelScale As Double 'value
     Private SectionIndex As Integer 'b true false int
     Private SectionLists() As PlotData.SectionListType 'set param
-    Private MinimumRows As Integer 'n factors
+    Private SegmentIndex As Integer
     Private MaximumRows As Integer 'x factor level
     Private ColumnSpan As Integer 'y factor levels
     Private _sigmaTable(,) As Double ' means
     Private ScatterWeights(,) As Double ' sd
     Private ScatterOffsets(,) As Double 'nMat
-    Private ScatterScale As Double 'min n
+    Private StatisticSigma As Double
     Private ScatterPlots() As ChartStructures.ScatterPlotType ' plot object
     Private ScatterCaption As String 'value
     Private ScatterBuilder As PlotData.ScatPlotMakeType 'set type of plot to create
@@ -295,7 +295,7 @@ Partial Friend NotInheritable Class ChartParameters
     Private StandardError As Double 'value
     Private MarginOfError As Double 'value
     Private EstimateCount As Integer 'value
-    Private ErrorRate As Double 'sum of power
+    Private LimitWidth As Double
     Private Power As Double
     Private EffectSize As Double 'power
     Private Ordering() As Integer 'flags
@@ -332,8 +332,8 @@ Partial Friend NotInheritable Class ChartParameters
     Private Kurtosis As Double
     Private RawValues() As Object
     Private FlagCount As Integer
-    Private AverageValue As Double
-    Private SkewValue As Double
+    Private XLimitsMax As Double
+    Private XLimitsMin As Double
     Private PeakValue As Double
     Private FloorValue As Double
     Private ExtraValues() As Object
@@ -393,7 +393,7 @@ Partial Friend NotInheritable Class ChartParameters
 
     ''' <summary>The exceptions section of the current segment (ControlChartHelpers.WriteRunExceptions).</summary>
     Private Sub PrintRSidePlot()
-        ControlChartHelpers.WriteRunExceptions(MinimumRows, _chartParams, XbarCharts, ColumnOrder, RowOrder, GroupNames, _messages, _rulers, SectionIndex, SectionLists, Iterations, ReferenceType, _panel)
+        ControlChartHelpers.WriteRunExceptions(SegmentIndex, _chartParams, XbarCharts, ColumnOrder, RowOrder, GroupNames, _messages, _rulers, SectionIndex, SectionLists, Iterations, ReferenceType, _panel)
     End Sub
 End Class
 End Namespace
