@@ -123,16 +123,16 @@ Namespace Charting
             ' replaces both. -1.7E+308 also marks a missing value in Bars.
             _minLowerBound = 1.7E+308
             _maxUpperBound = -1.7E+308
-            _maxValueSeen = _minLowerBound : _maxSpecBand = _maxUpperBound
-            _skewY = 1.7E+308 : _skewX = -1.7E+308
+            _meanPlotMin = _minLowerBound : _meanPlotMax = _maxUpperBound
+            _sdMin = 1.7E+308 : _sdMax = -1.7E+308
             ' mincount starts at the largest possible count and can only be lowered by rows that
             ' have data.
             For GroupIndex = 1 To GroupCount2
                 Parameters.mincount(GroupIndex) = Parameters.NumVars
             Next
             Parameters.MaxCount = 0
-            _kurtosisValue = -1.7E+308
-            _baselineValue = 1.7E+308
+            _valueMax = -1.7E+308
+            _valueMin = 1.7E+308
 
             RichTextHelper.AppendNote(Panel.RichTextBox_Notes, Messages(34))
 
@@ -208,22 +208,22 @@ Namespace Charting
                         End If
                         _endIndex = 0
                         _productValue = 0.0R
-                        _cacheFactor = 1.7E+308
-                        _cacheWeight = -1.7E+308
+                        _subgroupMin = 1.7E+308
+                        _subgroupMax = -1.7E+308
                         ' RawData is sized for every variable, then trimmed to the values present.
                         ' Only non-missing values are stored, from index 1.
                         ReDim Preserve Bars(CurrentIndex).RawData(Parameters.NumVars)
                         For RunIndex = 1 To Parameters.NumVars
                             If CBool(_flagStates(RunIndex)) = False Then
-                                _meanOffset = _objectSlots(RunIndex)
-                                _bufferWeights(RunIndex) = _meanOffset
+                                _cellValue = _objectSlots(RunIndex)
+                                _bufferWeights(RunIndex) = _cellValue
                                 ' The first call tracks extremes over all data; the second tracks
                                 ' this row only, to give its range.
-                                MathHelper.TrackMinMax(_meanOffset, _baselineValue, _kurtosisValue)
-                                MathHelper.TrackMinMax(_meanOffset, _cacheFactor, _cacheWeight)
+                                MathHelper.TrackMinMax(_cellValue, _valueMin, _valueMax)
+                                MathHelper.TrackMinMax(_cellValue, _subgroupMin, _subgroupMax)
                                 _productValue = _productValue + _bufferWeights(RunIndex)
                                 _endIndex = _endIndex + 1
-                                Bars(CurrentIndex).RawData(_endIndex) = _meanOffset
+                                Bars(CurrentIndex).RawData(_endIndex) = _cellValue
                             End If
                         Next
 
@@ -231,7 +231,7 @@ Namespace Charting
                         ReDim Preserve Bars(CurrentIndex).RawData(_endIndex)
 
                         'compute range
-                        Bars(CurrentIndex).Range = _cacheWeight - _cacheFactor
+                        Bars(CurrentIndex).Range = _subgroupMax - _subgroupMin
                         ' Rows outside every segment are charted but add nothing to the segment
                         ' counts, sums or ranges.
                         If GroupIndex > 0 Then
@@ -262,7 +262,7 @@ Namespace Charting
                         End If
 
                         MathHelper.TrackMinMax(Bars(CurrentIndex).Range, _minLowerBound, _maxUpperBound)
-                        MathHelper.TrackMinMax(Bars(CurrentIndex).xbar, _maxValueSeen, _maxSpecBand)
+                        MathHelper.TrackMinMax(Bars(CurrentIndex).xbar, _meanPlotMin, _meanPlotMax)
 
                         If _endIndex > 0 And GroupIndex > 0 Then
                             If _endIndex < Parameters.mincount(GroupIndex) Then Parameters.mincount(GroupIndex) = _endIndex
@@ -304,7 +304,7 @@ Namespace Charting
                                 _wCoordinates(GroupIndex) += _endIndex - 1
 
                                 'Computation variables
-                                MathHelper.TrackMinMax(Bars(CurrentIndex).StandardDeviation, _skewY, _skewX)
+                                MathHelper.TrackMinMax(Bars(CurrentIndex).StandardDeviation, _sdMin, _sdMax)
                                 If GroupIndex > 0 Then
                                     _referenceVector(GroupIndex) += Bars(CurrentIndex).StandardDeviation
                                 End If
@@ -395,25 +395,25 @@ Namespace Charting
                                 End If
                                 _endIndex = 0
                                 _productValue = 0.0R
-                                _cacheFactor = 1.7E+308
-                                _cacheWeight = -1.7E+308
+                                _subgroupMin = 1.7E+308
+                                _subgroupMax = -1.7E+308
                                 ReDim Preserve Bars(CurrentIndex).RawData(Parameters.NumVars)
                                 For RunIndex = 1 To Parameters.NumVars
                                     If CBool(_valueTypesPrimary(RunIndex).IsMissing) = False Then
-                                        _meanOffset = _objectSlots(_valueTypesPrimary(RunIndex).VarNo)
-                                        _bufferWeights(RunIndex) = _meanOffset
-                                        MathHelper.TrackMinMax(_meanOffset, _baselineValue, _kurtosisValue)
-                                        MathHelper.TrackMinMax(_meanOffset, _cacheFactor, _cacheWeight)
+                                        _cellValue = _objectSlots(_valueTypesPrimary(RunIndex).VarNo)
+                                        _bufferWeights(RunIndex) = _cellValue
+                                        MathHelper.TrackMinMax(_cellValue, _valueMin, _valueMax)
+                                        MathHelper.TrackMinMax(_cellValue, _subgroupMin, _subgroupMax)
                                         _productValue = _productValue + _bufferWeights(RunIndex)
                                         _endIndex = _endIndex + 1
-                                        Bars(CurrentIndex).RawData(_endIndex) = _meanOffset
+                                        Bars(CurrentIndex).RawData(_endIndex) = _cellValue
                                     End If
                                 Next
                                 Bars(CurrentIndex).NumRawData = _endIndex
                                 ReDim Preserve Bars(CurrentIndex).RawData(_endIndex)
 
                                 'compute range
-                                Bars(CurrentIndex).Range = _cacheWeight - _cacheFactor
+                                Bars(CurrentIndex).Range = _subgroupMax - _subgroupMin
 
                                 If GroupIndex > 0 Then
                                     Parameters.Count(GroupIndex) += 1
@@ -441,7 +441,7 @@ Namespace Charting
                                 End If
 
                                 MathHelper.TrackMinMax(Bars(CurrentIndex).Range, _minLowerBound, _maxUpperBound)
-                                MathHelper.TrackMinMax(Bars(CurrentIndex).xbar, _maxValueSeen, _maxSpecBand)
+                                MathHelper.TrackMinMax(Bars(CurrentIndex).xbar, _meanPlotMin, _meanPlotMax)
                                 If _endIndex > 0 And GroupIndex > 0 Then
                                     If _endIndex < Parameters.mincount(GroupIndex) Then Parameters.mincount(GroupIndex) = _endIndex
                                 End If
@@ -473,7 +473,7 @@ Namespace Charting
                                         _wCoordinates(GroupIndex) += _endIndex - 1 'number of degrees of freedom from subgroups (n-1)
 
                                         'Computation variables
-                                        MathHelper.TrackMinMax(Bars(CurrentIndex).StandardDeviation, _skewY, _skewX)
+                                        MathHelper.TrackMinMax(Bars(CurrentIndex).StandardDeviation, _sdMin, _sdMax)
                                         If GroupIndex > 0 Then
                                             _referenceVector(GroupIndex) += Bars(CurrentIndex).StandardDeviation
                                         End If

@@ -116,7 +116,7 @@ Namespace Charting
 
         End Sub
         ''' <summary>
-        ''' This widens _maxValueSeen (the lower bound) and _maxSpecBand (the upper bound) to take
+        ''' This widens _meanPlotMin (the lower bound) and _meanPlotMax (the upper bound) to take
         ''' in the spec limits, then the mean-chart limits of every group.
         ''' </summary>
         Private Sub CalculateSpecBands()
@@ -125,10 +125,10 @@ Namespace Charting
                 ' The upper spec is included only when the flag is exactly -1 (True). The lower
                 ' spec is included for any nonzero flag.
                 If Parameters.UpperSpecFlag = -1 Then
-                    MathHelper.ExpandRange(Parameters.UpperSpec, _maxValueSeen, _maxSpecBand)
+                    MathHelper.ExpandRange(Parameters.UpperSpec, _meanPlotMin, _meanPlotMax)
                 End If
                 If Parameters.LowerSpecFlag <> 0 Then
-                    MathHelper.ExpandRange(Parameters.LowerSpec, _maxValueSeen, _maxSpecBand)
+                    MathHelper.ExpandRange(Parameters.LowerSpec, _meanPlotMin, _meanPlotMax)
                 End If
             End If
 
@@ -156,11 +156,11 @@ Namespace Charting
                     ' mincount 1 gives xbar limits of center ±3 but widens the bounds to center
                     ' ±6.
                     _bandWidth = Parameters.PrimaryMult * SigmaTable(GroupIndex, ColumnIndex) / Math.Sqrt(Parameters.mincount(GroupIndex))
-                    If _maxSpecBand < _centerValue + _bandWidth Then
-                        _maxSpecBand = _centerValue + _bandWidth
+                    If _meanPlotMax < _centerValue + _bandWidth Then
+                        _meanPlotMax = _centerValue + _bandWidth
                     End If
-                    If _maxValueSeen > _centerValue - _bandWidth Then
-                        _maxValueSeen = _centerValue - _bandWidth
+                    If _meanPlotMin > _centerValue - _bandWidth Then
+                        _meanPlotMin = _centerValue - _bandWidth
                     End If
 
                 End If
@@ -171,11 +171,11 @@ Namespace Charting
                     _centroidY = _centerValue + Parameters.SecondaryMult * Parameters.XSigma(GroupIndex)
                     _centroidX = _centerValue - Parameters.SecondaryMult * Parameters.XSigma(GroupIndex)
                     _bandWidth = Parameters.SecondaryMult * SigmaTable(GroupIndex, ColumnIndex) / Math.Sqrt(Parameters.mincount(GroupIndex))
-                    If _maxSpecBand < _centerValue + _bandWidth Then
-                        _maxSpecBand = _centerValue + _bandWidth
+                    If _meanPlotMax < _centerValue + _bandWidth Then
+                        _meanPlotMax = _centerValue + _bandWidth
                     End If
-                    If _maxValueSeen > _centerValue - _bandWidth Then
-                        _maxValueSeen = _centerValue - _bandWidth
+                    If _meanPlotMin > _centerValue - _bandWidth Then
+                        _meanPlotMin = _centerValue - _bandWidth
                     End If
                 End If
 

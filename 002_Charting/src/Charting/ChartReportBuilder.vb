@@ -52,8 +52,8 @@ Namespace Charting
         Private _meanScale As Double
         Private _stdDevScale As Double
         Private D3Factor As Double
-        Private _kurtosisValue As Double
-        Private _baselineValue As Double
+        Private _valueMax As Double
+        Private _valueMin As Double
         Private _groupCount As Integer
         Private _rowCount As Integer
         Private _groupIndexes() As Integer
@@ -252,8 +252,8 @@ Namespace Charting
         Private _rotationMatrix(,) As Double
         Private _scaleY As Double
         Private _projectionMatrix(,) As Double
-        Private _skewX As Double
-        Private _skewY As Double
+        Private _sdMax As Double
+        Private _sdMin As Double
         Private _centroidX As Double
         Private _centroidY As Double
         Private _bandCount As Integer
@@ -307,12 +307,12 @@ Namespace Charting
         Private _valueTypesSecondary() As ValueModule.ValueType
         Private SegmentLabels() As String
         Private _labelsSecondary() As String
-        Private _meanOffset As Double
+        Private _cellValue As Double
         Private _sumValue As Double
         Private _sumSquares As Double
         Private _productValue As Double
-        Private _maxSpecBand As Double
-        Private _maxValueSeen As Double
+        Private _meanPlotMax As Double
+        Private _meanPlotMin As Double
         Private _matrixD(,) As Double
         Private _centerTable(,) As Double
         Private _matrixF(,) As Double
@@ -323,8 +323,8 @@ Namespace Charting
         Private _cacheCount As Integer
         Private XbarMaxValue As Double
         Private XbarMinValue As Double
-        Private _cacheWeight As Double
-        Private _cacheFactor As Double
+        Private _subgroupMax As Double
+        Private _subgroupMin As Double
         Private _objectSlots() As Object
         Private _objectBuffer() As Object
         Private _bufferValues() As Double
