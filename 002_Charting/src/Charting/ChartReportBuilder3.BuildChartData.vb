@@ -127,13 +127,13 @@ Namespace Charting
             Gradient = New Double(PageCount) {}
             ' Each min/max pair starts at opposite extremes so the first tracked value sets both;
             ' the same ±1.7E+308 values also mark missing ranges and uncomputed EWMA values.
-            Target = 1.7E+308
+            RangePlotMin = 1.7E+308
 
-            LowerSpec = -1.7E+308
-            Capacitance = Target
-            Resistance = LowerSpec
-            Smoothing = 1.7E+308
-            Bandwidth = -1.7E+308
+            RangePlotMax = -1.7E+308
+            MeanPlotMin = RangePlotMin
+            MeanPlotMax = RangePlotMax
+            SdMin = 1.7E+308
+            SdMax = -1.7E+308
             ' mincount starts at the largest possible count so each subgroup seen can only lower
             ' it.
             For _currentIndex = 1 To Iterations
@@ -141,9 +141,9 @@ Namespace Charting
             Next
             'Clear max count parameters
             _chartParams.MaxCount = 0
-            ' Delta and Epsilon track the largest and smallest single value over all subgroups.
-            Delta = -1.7E+308
-            Epsilon = 1.7E+308
+            ' ValueMax and ValueMin track the largest and smallest single value over all subgroups.
+            ValueMax = -1.7E+308
+            ValueMin = 1.7E+308
             RichTextHelper.AppendNote(_panel.RichTextBox_Notes, AxisLabels(34))
 
             If _chartParams.InputType = 0 Then
@@ -224,8 +224,8 @@ Namespace Charting
 
                         SeriesIndex = 0
                         Conductance = 0.0
-                        Seasonal = 1.7E+308
-                        Trend = -1.7E+308
+                        SubgroupMin = 1.7E+308
+                        SubgroupMax = -1.7E+308
                         With _xbarRecords(_pointIndex)
 
                             ' RawData is sized for every variable, then trimmed to the values
@@ -234,22 +234,22 @@ Namespace Charting
 
                             For FontSize = 1 To _chartParams.NumVars
                                 If VisibilityFlags(FontSize) = False Then
-                                    Pressure = CDbl(Attributes(FontSize))
-                                    Priors(FontSize) = Pressure
+                                    CellValue = CDbl(Attributes(FontSize))
+                                    Priors(FontSize) = CellValue
                                     'min/max of variable
-                                    MathHelper.TrackMinMax(Pressure, Epsilon, Delta)
+                                    MathHelper.TrackMinMax(CellValue, ValueMin, ValueMax)
                                     'min/max of subgroup values
-                                    MathHelper.TrackMinMax(Pressure, Seasonal, Trend)
+                                    MathHelper.TrackMinMax(CellValue, SubgroupMin, SubgroupMax)
                                     Conductance = Conductance + Priors(FontSize)
                                     SeriesIndex = SeriesIndex + 1
-                                    .RawData(SeriesIndex) = Pressure
+                                    .RawData(SeriesIndex) = CellValue
                                 End If
                             Next
 
                             .NumRawData = SeriesIndex
                             ReDim Preserve .RawData(SeriesIndex)
 
-                            .Range = Trend - Seasonal
+                            .Range = SubgroupMax - SubgroupMin
 
                             If _currentIndex > 0 Then
                                 _chartParams.Count(_currentIndex) += 1
@@ -283,8 +283,8 @@ Namespace Charting
                                 .ErLimits.Lower = -1.7E+308
                             End If
 
-                            MathHelper.TrackMinMax(.Range, Target, LowerSpec)
-                            MathHelper.TrackMinMax(.xbar, Capacitance, Resistance)
+                            MathHelper.TrackMinMax(.Range, RangePlotMin, RangePlotMax)
+                            MathHelper.TrackMinMax(.xbar, MeanPlotMin, MeanPlotMax)
 
                             ' Only in-segment subgroups with data lower the segment's smallest
                             ' count.
@@ -345,7 +345,7 @@ Namespace Charting
                                     Envelope(_currentIndex) += (SeriesIndex - 1)
 
                                     'min/max of subgroup S.D.
-                                    MathHelper.TrackMinMax(.StandardDeviation, Smoothing, Bandwidth)
+                                    MathHelper.TrackMinMax(.StandardDeviation, SdMin, SdMax)
 
                                     If _currentIndex > 0 Then
                                         TickPositions(_currentIndex) += .StandardDeviation
@@ -443,8 +443,8 @@ Namespace Charting
 
                                 SeriesIndex = 0
                                 Conductance = 0.0
-                                Seasonal = 1.7E+308
-                                Trend = -1.7E+308
+                                SubgroupMin = 1.7E+308
+                                SubgroupMax = -1.7E+308
                                 With _xbarRecords(_pointIndex)
 
                                     ReDim Preserve .RawData(_chartParams.NumVars)
@@ -453,22 +453,22 @@ Namespace Charting
                                         If valueRecords(FontSize).IsMissing = False Then
                                             ' VarNo maps the variable position to its slot in
                                             ' Attributes.
-                                            Pressure = CDbl(Attributes(valueRecords(FontSize).VarNo))
-                                            Priors(FontSize) = Pressure
+                                            CellValue = CDbl(Attributes(valueRecords(FontSize).VarNo))
+                                            Priors(FontSize) = CellValue
                                             'min/max of variable
-                                            MathHelper.TrackMinMax(Pressure, Epsilon, Delta)
+                                            MathHelper.TrackMinMax(CellValue, ValueMin, ValueMax)
                                             'min/max of subgroup values
-                                            MathHelper.TrackMinMax(Pressure, Seasonal, Trend)
+                                            MathHelper.TrackMinMax(CellValue, SubgroupMin, SubgroupMax)
                                             Conductance = Conductance + Priors(FontSize)
                                             SeriesIndex = SeriesIndex + 1
-                                            .RawData(SeriesIndex) = Pressure
+                                            .RawData(SeriesIndex) = CellValue
                                         End If
                                     Next
 
                                     .NumRawData = SeriesIndex
                                     ReDim Preserve .RawData(SeriesIndex)
 
-                                    .Range = Trend - Seasonal
+                                    .Range = SubgroupMax - SubgroupMin
 
                                     If _currentIndex > 0 Then
                                         _chartParams.Count(_currentIndex) += 1
@@ -499,8 +499,8 @@ Namespace Charting
                                         .ErLimits.Lower = -1.7E+308
                                     End If
 
-                                    MathHelper.TrackMinMax(.Range, Target, LowerSpec)
-                                    MathHelper.TrackMinMax(.xbar, Capacitance, Resistance)
+                                    MathHelper.TrackMinMax(.Range, RangePlotMin, RangePlotMax)
+                                    MathHelper.TrackMinMax(.xbar, MeanPlotMin, MeanPlotMax)
 
                                     If (SeriesIndex > 0) And (_currentIndex > 0) Then
                                         If SeriesIndex < _chartParams.mincount(_currentIndex) Then
@@ -555,7 +555,7 @@ Namespace Charting
                                             Envelope(_currentIndex) += (SeriesIndex - 1)
 
                                             'min/max of subgroup S.D.
-                                            MathHelper.TrackMinMax(.StandardDeviation, Smoothing, Bandwidth)
+                                            MathHelper.TrackMinMax(.StandardDeviation, SdMin, SdMax)
 
                                             If _currentIndex > 0 Then
                                                 TickPositions(_currentIndex) += .StandardDeviation
@@ -689,7 +689,7 @@ Namespace Charting
                             If (InterceptValue <> -1.7E+308) And (Momentum <> -1.7E+308) Then
                                 Marker = Marker + 1
                                 _xbarRecords(_pointIndex).Range = Math.Abs(InterceptValue - Momentum)
-                                MathHelper.TrackMinMax(_xbarRecords(_pointIndex).Range, Target, LowerSpec)
+                                MathHelper.TrackMinMax(_xbarRecords(_pointIndex).Range, RangePlotMin, RangePlotMax)
                                 Quantile = Quantile + _xbarRecords(_pointIndex).Range
                             Else
                                 _xbarRecords(_pointIndex).Range = -1.7E+308

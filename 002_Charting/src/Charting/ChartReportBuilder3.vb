@@ -37,7 +37,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Dim ColumnCount As Integer
 
-    Dim StepY As Double
+    Dim CenterValue As Double
 
     Dim RowCount As Integer
 
@@ -110,9 +110,9 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Dim Gamma As Double
 
-    Dim Delta As Double
+    Dim ValueMax As Double
 
-    Dim Epsilon As Double
+    Dim ValueMin As Double
 
     Dim RowIndex As Integer
 
@@ -134,7 +134,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Dim ControlUpperLimit As Double
 
-    Dim ControlLowerLimit As Double
+    Dim CombinedSpread As Double
 
     Dim Deviation As Double
 
@@ -383,7 +383,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Dim UpperBound As Double
 
-    Dim MedianValue As Double
+    Dim LimitLower As Double
 
     Dim Sequence() As Integer
 
@@ -394,7 +394,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Dim Total As Double
 
-    Dim Average As Double
+    Dim LimitUpper As Double
 
     Dim _chartParams As ChartDataModule.QCXbarParmsType
 
@@ -417,9 +417,9 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Dim UpperSpec As Double
 
-    Dim LowerSpec As Double
+    Dim RangePlotMax As Double
 
-    Dim Target As Double
+    Dim RangePlotMin As Double
 
     Dim Dimension As Integer
 
@@ -468,9 +468,9 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Dim Transform(,) As Double
 
-    Dim Floor As Double
+    Dim SdPlotMax As Double
 
-    Dim Gap As Double
+    Dim SdPlotMin As Double
 
     Dim Distances(,) As Double
 
@@ -478,13 +478,13 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Dim Kernel(,) As Double
 
-    Dim Bandwidth As Double
+    Dim SdMax As Double
 
-    Dim Smoothing As Double
+    Dim SdMin As Double
 
-    Dim Damping As Double
+    Dim SecondaryLower As Double
 
-    Dim Decay As Double
+    Dim SecondaryUpper As Double
 
     Dim ShapeIndex As Integer
 
@@ -588,7 +588,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Private Units() As String
 
-    Private Pressure As Double
+    Private CellValue As Double
 
     Private Density As Double
 
@@ -596,9 +596,9 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Private Conductance As Double
 
-    Private Resistance As Double
+    Private MeanPlotMax As Double
 
-    Private Capacitance As Double
+    Private MeanPlotMin As Double
 
     Private Lattice(,) As Double
 
@@ -610,7 +610,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Private Gradient() As Double
 
-    Private LearningRate As Double
+    Private AxisLimitWidth As Double
 
     Dim Parameters() As Object
 
@@ -620,9 +620,9 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Dim Drift As Double
 
-    Dim Trend As Double
+    Dim SubgroupMax As Double
 
-    Dim Seasonal As Double
+    Dim SubgroupMin As Double
 
     ''' <summary>
     ''' For the scatter analyses new module
@@ -645,9 +645,9 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Dim Options() As Object
 
-    Dim Hazard As Double
+    Dim SpreadAxisMax As Double
 
-    Dim Survival As Double
+    Dim SpreadAxisMin As Double
 
     Dim Observations() As Double
 
