@@ -22,12 +22,12 @@ Namespace Charting
                 RankUtilities.SortValues2(CInt(_groupOneStats.N), _groupOneValues)
                 _groupOneStats.Median = Percentiles2.ComputeQuantileDirect(1, 0.5, CInt(_groupOneStats.N), _groupOneValues)
                 ' Actually get median confidence limits if you wanted to
-                MathHelper2.ComputeMedianLimits((_groupOneStats.N), 0.5, _lowerLimit, _quartileThree, _quartileOne, _pValue)
+                MathHelper2.ComputeMedianLimits((_groupOneStats.N), 0.5, _alpha, _medianLowerRank, _medianUpperRank, _medianLowerTail)
                 ' The limits are used as indices into the sorted array only when both are
                 ' positive. Otherwise -1.7E+308 marks both limits as unavailable.
-                If _quartileThree > 0 And _quartileOne > 0 Then
-                    _groupOneStats.LCLMedian = _groupOneValues(CInt(_quartileThree))
-                    _groupOneStats.UCLMedian = _groupOneValues(CInt(_quartileOne))
+                If _medianLowerRank > 0 And _medianUpperRank > 0 Then
+                    _groupOneStats.LCLMedian = _groupOneValues(CInt(_medianLowerRank))
+                    _groupOneStats.UCLMedian = _groupOneValues(CInt(_medianUpperRank))
                 Else
                     _groupOneStats.LCLMedian = -1.7E+308
                     _groupOneStats.UCLMedian = -1.7E+308
@@ -41,17 +41,17 @@ Namespace Charting
                 RankUtilities.SortValues2(CInt(_groupTwoStats.N), _groupTwoValues)
                 _groupTwoStats.Median = Percentiles2.ComputeQuantileDirect(1, 0.5, CInt(_groupTwoStats.N), _groupTwoValues)
                 ' Actually get median confidence limits if you wanted to
-                MathHelper2.ComputeMedianLimits((_groupTwoStats.N), 0.5, _lowerLimit, _quartileThree, _quartileOne, _pValue)
-                If _quartileThree > 0 And _quartileOne > 0 Then
-                    _groupTwoStats.LCLMedian = _groupTwoValues(CInt(_quartileThree))
-                    _groupTwoStats.UCLMedian = _groupTwoValues(CInt(_quartileOne))
+                MathHelper2.ComputeMedianLimits((_groupTwoStats.N), 0.5, _alpha, _medianLowerRank, _medianUpperRank, _medianLowerTail)
+                If _medianLowerRank > 0 And _medianUpperRank > 0 Then
+                    _groupTwoStats.LCLMedian = _groupTwoValues(CInt(_medianLowerRank))
+                    _groupTwoStats.UCLMedian = _groupTwoValues(CInt(_medianUpperRank))
                 Else
                     _groupTwoStats.LCLMedian = -1.7E+308
                     _groupTwoStats.UCLMedian = -1.7E+308
                 End If
             End If
-            ' Both groups take the same alpha from _lowerLimit.
-            _groupOneStats.Alpha = _lowerLimit : _groupTwoStats.Alpha = _lowerLimit
+            ' Both groups take the same alpha from _alpha.
+            _groupOneStats.Alpha = _alpha : _groupTwoStats.Alpha = _alpha
             _tTestResult.Equal.HypoValue = _median : _tTestResult.Equal.Alpha = _valueOne : _tTestResult.Unequal.HypoValue = _median : _tTestResult.Unequal.Alpha = _valueOne : _tTestResult.Z.HypoValue = _median : _tTestResult.Z.Alpha = _valueOne
             ' SqrtB1ZScore = 0 and B2prob = 1 are neutral defaults. They are set before the early exit, so
             ' they stay in place when a group is empty.
@@ -110,7 +110,7 @@ Namespace Charting
             ' ComputeTwoSampleTest, which receives these stats records.
             _groupOneStats.SumSquares = _scatterX(2)
             _groupTwoStats.SumSquares = _scatterY(2)
-            BootstrapLimits.ComputeTwoSampleTest(_groupOneStats, _groupTwoStats, _tTestResult, _pageCount, _lowerLimit, _scaleFactorOne, _scaleFactorTwo)
+            BootstrapLimits.ComputeTwoSampleTest(_groupOneStats, _groupTwoStats, _tTestResult, _pageCount, _alpha, _scaleFactorOne, _scaleFactorTwo)
             MomentsCalculator.ComputeNormalityTests(_groupOneStats.N, _scatterX, _valuesOne, _normalityOne)
             MomentsCalculator.ComputeNormalityTests(_groupTwoStats.N, _scatterY, _valuesTwo, _normalityTwo)
 

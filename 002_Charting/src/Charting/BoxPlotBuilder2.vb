@@ -14,7 +14,7 @@ Partial Friend NotInheritable Class BoxPlotBuilder2
     Private _currentGroupCode As Integer
     Private _groupOneCode As Integer
     Private _groupTwoCode As Integer
-    Private _lowerLimit As Double
+    Private _alpha As Double
     Private _upperLimit As Double
     Private _outputPrefix As String
     Private _pageCount As Integer
@@ -31,8 +31,8 @@ Partial Friend NotInheritable Class BoxPlotBuilder2
     Private _factorsTwo As StatisticalTypes.FactorType()
     Private _heType As PlotData.HeType
     Private _median As Double
-    Private _quartileOne As Double
-    Private _quartileThree As Double
+    Private _medianUpperRank As Double
+    Private _medianLowerRank As Double
     Private _boxPlotInput As BoxPlotModule.BoxPlotInStructure
     Private _inputType As BRAVATRO.Enums._InputType
     Private _columnIndex As Integer
@@ -60,7 +60,7 @@ Partial Friend NotInheritable Class BoxPlotBuilder2
     Private _rawCells As Object()
     Private _criticalValue As Double
     Private _testStatistic As Double
-    Private _pValue As Double
+    Private _medianLowerTail As Double
     Private _outputLineOne As String
     Private _outputLineTwo As String
     Private _totalCount As Integer
