@@ -57,10 +57,10 @@ Friend NotInheritable Partial Class ChartBuilder
         ' Each running extreme starts at the opposite end of the Double range, so the first limit
         ' passed to StrikeArrayMinMax replaces it. The X-bar pair and the range pair are kept
         ' apart, so each chart gets its own scale.
-        _offsetA = -1.7E+308
-        _offsetB = -_offsetA
-        _rangeLowestLimit = -1.7E+308
-        _rangeHighestLimit = -_rangeLowestLimit
+        _xLimitsMax = -1.7E+308
+        _xLimitsMin = -_xLimitsMax
+        _rLimitsMax = -1.7E+308
+        _rLimitsMin = -_rLimitsMax
 
         For _pointIndex = 1 To _chartParams.obscount
             If _pointIndex Mod 1000 = 0 Then
@@ -89,16 +89,16 @@ Friend NotInheritable Partial Class ChartBuilder
                     _limitWidth = _chartParams.PrimaryMult * _extraScale
                     RuleFlags(_pointIndex).XPriLimits.Upper = _chartParams.Mean(Index) + _limitWidth
                     RuleFlags(_pointIndex).XPriLimits.Lower = _chartParams.Mean(Index) - _limitWidth
-                    MathHelper.StrikeArrayMinMax(RuleFlags(_pointIndex).XPriLimits.Upper, _offsetB, _offsetA)
-                    MathHelper.StrikeArrayMinMax(RuleFlags(_pointIndex).XPriLimits.Lower, _offsetB, _offsetA)
+                    MathHelper.StrikeArrayMinMax(RuleFlags(_pointIndex).XPriLimits.Upper, _xLimitsMin, _xLimitsMax)
+                    MathHelper.StrikeArrayMinMax(RuleFlags(_pointIndex).XPriLimits.Lower, _xLimitsMin, _xLimitsMax)
                 End If
 
                 If _chartParams.SecondaryFlag = 1 Then
                     _limitWidth = _chartParams.SecondaryMult * _extraScale
                     RuleFlags(_pointIndex).XSecLimits.Upper = _chartParams.Mean(Index) + _limitWidth
                     RuleFlags(_pointIndex).XSecLimits.Lower = _chartParams.Mean(Index) - _limitWidth
-                    MathHelper.StrikeArrayMinMax(RuleFlags(_pointIndex).XSecLimits.Upper, _offsetB, _offsetA)
-                    MathHelper.StrikeArrayMinMax(RuleFlags(_pointIndex).XSecLimits.Lower, _offsetB, _offsetA)
+                    MathHelper.StrikeArrayMinMax(RuleFlags(_pointIndex).XSecLimits.Upper, _xLimitsMin, _xLimitsMax)
+                    MathHelper.StrikeArrayMinMax(RuleFlags(_pointIndex).XSecLimits.Lower, _xLimitsMin, _xLimitsMax)
                 End If
 
                 ' This overwrites _chartParams.Mean(Index) with the range or standard-deviation
@@ -141,8 +141,8 @@ Friend NotInheritable Partial Class ChartBuilder
                         RuleFlags(_pointIndex).Rprilimits.Lower = _chartParams.Mean(Index) - _limitWidth
                     End If
 
-                    MathHelper.StrikeArrayMinMax(RuleFlags(_pointIndex).Rprilimits.Upper, _rangeHighestLimit, _rangeLowestLimit)
-                    MathHelper.StrikeArrayMinMax(RuleFlags(_pointIndex).Rprilimits.Lower, _rangeHighestLimit, _rangeLowestLimit)
+                    MathHelper.StrikeArrayMinMax(RuleFlags(_pointIndex).Rprilimits.Upper, _rLimitsMin, _rLimitsMax)
+                    MathHelper.StrikeArrayMinMax(RuleFlags(_pointIndex).Rprilimits.Lower, _rLimitsMin, _rLimitsMax)
                 End If
 
                 If _chartParams.SecondaryFlag = 1 Then
@@ -155,8 +155,8 @@ Friend NotInheritable Partial Class ChartBuilder
                         RuleFlags(_pointIndex).RSecLimits.Lower = _chartParams.Mean(Index) - _limitWidth
                     End If
 
-                    MathHelper.StrikeArrayMinMax(RuleFlags(_pointIndex).RSecLimits.Upper, _rangeHighestLimit, _rangeLowestLimit)
-                    MathHelper.StrikeArrayMinMax(RuleFlags(_pointIndex).RSecLimits.Lower, _rangeHighestLimit, _rangeLowestLimit)
+                    MathHelper.StrikeArrayMinMax(RuleFlags(_pointIndex).RSecLimits.Upper, _rLimitsMin, _rLimitsMax)
+                    MathHelper.StrikeArrayMinMax(RuleFlags(_pointIndex).RSecLimits.Lower, _rLimitsMin, _rLimitsMax)
                 End If
             End If
         Next

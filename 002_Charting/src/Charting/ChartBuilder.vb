@@ -222,8 +222,8 @@ Partial Friend NotInheritable Class ChartBuilder
 	Private _matrixB(,) As Double
 	Private _determinant As Double
 	Private _matrixC(,) As Double
-	Private _rangeLowestLimit As Double
-	Private _rangeHighestLimit As Double
+	Private _rLimitsMax As Double
+	Private _rLimitsMin As Double
 	Private _seriesLength As Integer
 	Private _normalizedValue As Double
 	Private _outlierCount As Integer
@@ -308,8 +308,8 @@ Partial Friend NotInheritable Class ChartBuilder
 	Private Margin As Double
 	Private _attributeValues() As Object
 	Private _attributeCount As Integer
-	Private _offsetA As Double
-	Private _offsetB As Double
+	Private _xLimitsMax As Double
+	Private _xLimitsMin As Double
 	Private _offsetC As Double
 	Private _offsetD As Double
 	Private _rawValues() As Object
