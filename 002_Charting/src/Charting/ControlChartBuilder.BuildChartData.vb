@@ -279,11 +279,11 @@ Partial Friend NotInheritable Class ControlChartBuilder
                         _points(_pointIndex).StandardDeviation = 0.0
                         For LineIndex = 1 To _parameters.NumVars
                             If EnabledFlags(LineIndex) = False Then
-                                Zoom = Percentiles(LineIndex) - SubgroupMean
-                                Zoom = Zoom * Zoom
-                                _points(_pointIndex).SSTotal += Zoom
-                                If Phase > 0 Then Gains(Phase) += Zoom
-                                _points(_pointIndex).StandardDeviation += Zoom
+                                SquaredDeviation = Percentiles(LineIndex) - SubgroupMean
+                                SquaredDeviation = SquaredDeviation * SquaredDeviation
+                                _points(_pointIndex).SSTotal += SquaredDeviation
+                                If Phase > 0 Then Gains(Phase) += SquaredDeviation
+                                _points(_pointIndex).StandardDeviation += SquaredDeviation
                                 ' RowCount skips the first present value, so SsTotalCount and
                                 ' Biases grow by LastIndex - 1 per subgroup, its degrees of
                                 ' freedom. Example: values 4, 6 and 8 have mean 6, squared
@@ -464,11 +464,11 @@ Partial Friend NotInheritable Class ControlChartBuilder
                                 _points(_pointIndex).StandardDeviation = 0.0#
                                 For LineIndex = 1 To _parameters.NumVars
                                     If SampleValues(LineIndex).IsMissing = False Then
-                                        Zoom = Percentiles(LineIndex) - SubgroupMean
-                                        Zoom = Zoom * Zoom
-                                        _points(_pointIndex).SSTotal += Zoom
-                                        If Phase > 0 Then Gains(Phase) += Zoom
-                                        _points(_pointIndex).StandardDeviation += Zoom
+                                        SquaredDeviation = Percentiles(LineIndex) - SubgroupMean
+                                        SquaredDeviation = SquaredDeviation * SquaredDeviation
+                                        _points(_pointIndex).SSTotal += SquaredDeviation
+                                        If Phase > 0 Then Gains(Phase) += SquaredDeviation
+                                        _points(_pointIndex).StandardDeviation += SquaredDeviation
                                         If RowCount = 1 Then
                                             _points(_pointIndex).SsTotalCount += 1
                                             If Phase > 0 Then Biases(Phase) += 1.0#
@@ -566,7 +566,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                 _parameters.RangeChart = 0
                 RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(133))
                 Capacity = 0
-                Tilt = 0.0#
+                RangeSum = 0.0#
                 PreviousXbar = VLMin
                 For _pointIndex = 1 To _parameters.obscount
                     If _pointIndex Mod 1000 = 0 Then
@@ -578,7 +578,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                         Capacity = Capacity + 1
                         _points(_pointIndex).Range = Math.Abs(PreviousXbar - CurrentXbar)
                         MathHelper.UpdateMinMax(_points(_pointIndex).Range, RangePlotMin, RangePlotMax)
-                        Tilt = Tilt + _points(_pointIndex).Range
+                        RangeSum = RangeSum + _points(_pointIndex).Range
                     Else
                         _points(_pointIndex).Range = VLMin
                     End If
@@ -586,7 +586,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                 Next _pointIndex
                 AppHelpers.Tick()
                 If Capacity > 0 Then
-                    Ordinate = Tilt / Capacity
+                    Ordinate = RangeSum / Capacity
                 Else
                     Ordinate = 0.0#
                 End If

@@ -93,13 +93,13 @@ Partial Friend NotInheritable Class ControlChartBuilder
         ReportPrinter.SetPosition(Header, 0, 0)
         ReportPrinter.ApplyTabsToSelection(_rulers(8), Header)
         ' Reset the accumulators: TopMargin is the chi-square total, TickCount the number of
-        ' groups, Velocity and Acceleration the pooled expected and observed counts, Tolerance and
+        ' groups, PooledExpected and PooledObserved the pooled expected and observed counts, Tolerance and
         ' Ratio the running expected and observed totals, and PointCount the 0, 1, 2 state of the
         ' tail fold.
         TopMargin = 0
         TickCount = 0
-        Velocity = 0
-        Acceleration = 0
+        PooledExpected = 0
+        PooledObserved = 0
         Tolerance = 0
         Ratio = 0
         PointCount = 0
@@ -145,25 +145,25 @@ Partial Friend NotInheritable Class ControlChartBuilder
                 ' Spacing is the running expected fraction of capcount.
                 Spacing = Tolerance / _parameters.capcount(Phase)
 
-                Velocity = Velocity + MinValue
-                Acceleration = Acceleration + _parameters.Freq(Phase, Bucket)
+                PooledExpected = PooledExpected + MinValue
+                PooledObserved = PooledObserved + _parameters.Freq(Phase, Bucket)
 
                 If Spacing > 0.95 And PointCount = 0 Then
-                    Velocity = Velocity + _parameters.capcount(Phase) - Tolerance
-                    Acceleration = Acceleration + _parameters.capcount(Phase) - Ratio
+                    PooledExpected = PooledExpected + _parameters.capcount(Phase) - Tolerance
+                    PooledObserved = PooledObserved + _parameters.capcount(Phase) - Ratio
                     PointCount = 1
                 End If
 
                 ' Bins are pooled until the pooled expected count is over 5, and the last bin
                 ' always closes a group. With PointCount at 2, no later group closes, and those
                 ' rows get a zero contribution.
-                If (Velocity > 5 Or Bucket = 8) And PointCount < 2 Then
+                If (PooledExpected > 5 Or Bucket = 8) And PointCount < 2 Then
                     TickCount = TickCount + 1
                     ' Contribution is (O - E)^2 / E for the pooled group. With E = 6.68 and O = 9
                     ' it is 5.3824 / 6.68, about 0.806.
-                    RightMargin = ((Acceleration - Velocity) * (Acceleration - Velocity)) / Velocity
-                    Velocity = 0
-                    Acceleration = 0
+                    RightMargin = ((PooledObserved - PooledExpected) * (PooledObserved - PooledExpected)) / PooledExpected
+                    PooledExpected = 0
+                    PooledObserved = 0
                     If PointCount = 1 Then PointCount = 2
                 Else
                     RightMargin = 0

@@ -28,40 +28,40 @@ Partial Friend NotInheritable Class ControlChartBuilder
                 ScaleFactor = Factor * CorrelationMatrix(Phase, Mode)
                 CenterX = Precision * CorrelationMatrix(Phase, Mode)
                 BaseLine = MathHelper.ScaleValue(ScaleFactor, CenterX)
-                Length = Base
-                Depth = Exponent
+                Length = SdPlotMin
+                Depth = SdPlotMax
             End If
             _parameters.rcenter(Phase) = Scale
             _parameters.rsigma(Phase) = BaseLine
             If _parameters.PrimaryMult <> 0 Then
                 ' Primary limits are centre ± PrimaryMult × ScaleFactor. With Scale 10,
                 ' PrimaryMult 3 and ScaleFactor 2, the limits are 16 and 4.
-                Radius = Scale + _parameters.PrimaryMult * ScaleFactor
-                Skewness = Scale - _parameters.PrimaryMult * ScaleFactor
+                LimitUpper = Scale + _parameters.PrimaryMult * ScaleFactor
+                LimitLower = Scale - _parameters.PrimaryMult * ScaleFactor
                 ' Only the chart family in use gets real limits; the other family's limits for
                 ' this stage are set to zero.
                 If _parameters.RangeChart = 0 Then
-                    If RangePlotMax < Radius Then
-                        RangePlotMax = Radius
+                    If RangePlotMax < LimitUpper Then
+                        RangePlotMax = LimitUpper
                     End If
-                    If RangePlotMin > Skewness Then
-                        RangePlotMin = Skewness
+                    If RangePlotMin > LimitLower Then
+                        RangePlotMin = LimitLower
                     End If
-                    _parameters.rbarLow(Phase) = Skewness
-                    _parameters.rbarUp(Phase) = Radius
+                    _parameters.rbarLow(Phase) = LimitLower
+                    _parameters.rbarUp(Phase) = LimitUpper
                     _parameters.sbarLow(Phase) = 0
                     _parameters.sbarUp(Phase) = 0
                 Else
-                    If Exponent < Radius Then
-                        Exponent = Radius
+                    If SdPlotMax < LimitUpper Then
+                        SdPlotMax = LimitUpper
                     End If
-                    If Base > Skewness Then
-                        Base = Skewness
+                    If SdPlotMin > LimitLower Then
+                        SdPlotMin = LimitLower
                     End If
                     _parameters.rbarLow(Phase) = 0
                     _parameters.rbarUp(Phase) = 0
-                    _parameters.sbarLow(Phase) = Skewness
-                    _parameters.sbarUp(Phase) = Radius
+                    _parameters.sbarLow(Phase) = LimitLower
+                    _parameters.sbarUp(Phase) = LimitUpper
                 End If
             End If
             ' Progress advances twice per stage, once after limits and once after the regression
@@ -69,21 +69,21 @@ Partial Friend NotInheritable Class ControlChartBuilder
             AppHelpers.Tick()
             If _parameters.SecondaryFlag <> 0 Then
                 ' Secondary limits only widen the plotting range; they are not stored per stage.
-                Radius = Scale + _parameters.SecondaryMult * BaseLine
-                Skewness = Scale - _parameters.SecondaryMult * BaseLine
+                LimitUpper = Scale + _parameters.SecondaryMult * BaseLine
+                LimitLower = Scale - _parameters.SecondaryMult * BaseLine
                 If _parameters.RangeChart = 0 Then
-                    If RangePlotMax < Radius Then
-                        RangePlotMax = Radius
+                    If RangePlotMax < LimitUpper Then
+                        RangePlotMax = LimitUpper
                     End If
-                    If RangePlotMin > Skewness Then
-                        RangePlotMin = Skewness
+                    If RangePlotMin > LimitLower Then
+                        RangePlotMin = LimitLower
                     End If
                 Else
-                    If Exponent < Radius Then
-                        Exponent = Radius
+                    If SdPlotMax < LimitUpper Then
+                        SdPlotMax = LimitUpper
                     End If
-                    If Base > Skewness Then
-                        Base = Skewness
+                    If SdPlotMin > LimitLower Then
+                        SdPlotMin = LimitLower
                     End If
                 End If
             End If
@@ -103,7 +103,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                 MathHelper.ExtendRange(_parameters.LowerSpec, MeanPlotMin, MeanPlotMax)
             End If
         End If
-        Lambda = System.Math.Sqrt(_parameters.MaxCount)
+        SqrtMaxCount = System.Math.Sqrt(_parameters.MaxCount)
         For Phase = 1 To EndColumn
             If _parameters.FixedMeanInt <> 0 Then
                 ' A nonzero FixedMeanInt takes the centre from column 0 of MeanTable; otherwise it
@@ -117,7 +117,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
             ' plotting range below uses each stage's own mincount. A smaller mincount widens the
             ' range past the stored limits. With sigma 4, MaxCount 16 and mincount 4 at multiplier
             ' 3, the stored limit is Scale ± 3, but the range covers Scale ± 6.
-            _parameters.XSigma(Phase) = CorrelationMatrix(Phase, Mode) / Lambda
+            _parameters.XSigma(Phase) = CorrelationMatrix(Phase, Mode) / SqrtMaxCount
             If _parameters.PrimaryMult <> 0 Then
                 _parameters.xbarUp(Phase) = Scale + (_parameters.PrimaryMult * _parameters.XSigma(Phase))
                 _parameters.xbarLow(Phase) = Scale - (_parameters.PrimaryMult * _parameters.XSigma(Phase))

@@ -7,8 +7,8 @@ Partial Friend NotInheritable Class ControlChartBuilder
         Dim FirstPoint As Integer
         ' The extent passed to MathHelper.Update starts at plus and minus the decision limit,
         ' before any sums are added.
-        Slope = _parameters.CusumH
-        Intercept = -_parameters.CusumH
+        CusumPlotMax = _parameters.CusumH
+        CusumPlotMin = -_parameters.CusumH
         For Phase = 1 To EndColumn
             FirstPoint = 1
             ' Phases whose sigma is zero or negative are skipped. This keeps the division in Phi
@@ -17,8 +17,8 @@ Partial Friend NotInheritable Class ControlChartBuilder
                 RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _messages(120))
                 ' Both sums restart at zero for every phase, so no carry-over crosses a phase
                 ' boundary.
-                Position = 0
-                Displacement = 0
+                UpperCusum = 0
+                LowerCusum = 0
                 For _pointIndex = 1 To _parameters.obscount
                     If _pointIndex Mod 1000 = 0 Then
                         AppHelpers.Tick()
@@ -36,37 +36,37 @@ Partial Friend NotInheritable Class ControlChartBuilder
                             ' once per phase, at its first non-empty subgroup.
                             If FirstPoint = 1 Then
                                 If _parameters.CuSumStart <> 0 Then
-                                    Position = _parameters.CusumH / 2
-                                    Displacement = _parameters.CusumH / 2
+                                    UpperCusum = _parameters.CusumH / 2
+                                    LowerCusum = _parameters.CusumH / 2
                                 End If
                                 FirstPoint = 0
                             End If
                             ' This is the standardized mean. For example, xbar 10.6, center 10 and
                             ' sigma 0.2 give Phi = 3.
                             Phi = (_points(_pointIndex).xbar - _parameters.XCenter(Phase)) / _parameters.XSigma(Phase)
-                            Position = MathHelper.ScaleValue(0.0#, Phi - _parameters.CuSumK + Position)
-                            Displacement = MathHelper.ScaleValue(0.0#, -Phi - _parameters.CuSumK + Displacement)
-                            _points(_pointIndex).Cusum.Upper = Position
+                            UpperCusum = MathHelper.ScaleValue(0.0#, Phi - _parameters.CuSumK + UpperCusum)
+                            LowerCusum = MathHelper.ScaleValue(0.0#, -Phi - _parameters.CuSumK + LowerCusum)
+                            _points(_pointIndex).Cusum.Upper = UpperCusum
                             ' The lower sum is kept positive while accumulating and stored
                             ' negated, so it plots below zero.
-                            _points(_pointIndex).Cusum.Lower = -Displacement
-                            MathHelper.Update(Position, Intercept, Slope)
-                            MathHelper.Update(-Displacement, Intercept, Slope)
+                            _points(_pointIndex).Cusum.Lower = -LowerCusum
+                            MathHelper.Update(UpperCusum, CusumPlotMin, CusumPlotMax)
+                            MathHelper.Update(-LowerCusum, CusumPlotMin, CusumPlotMax)
                             ' The sums are stored before this restart, so the point that crosses
                             ' CusumH shows its exceeded value. CuSumRestart 0 resets to zero and 1
                             ' resets to half the limit. Any other value lets the sum keep running.
-                            If Position > _parameters.CusumH Then
+                            If UpperCusum > _parameters.CusumH Then
                                 If _parameters.CuSumRestart = 0 Then
-                                    Position = 0
+                                    UpperCusum = 0
                                 ElseIf _parameters.CuSumRestart = 1 Then
-                                    Position = _parameters.CusumH / 2
+                                    UpperCusum = _parameters.CusumH / 2
                                 End If
                             End If
-                            If Displacement > _parameters.CusumH Then
+                            If LowerCusum > _parameters.CusumH Then
                                 If _parameters.CuSumRestart = 0 Then
-                                    Displacement = 0
+                                    LowerCusum = 0
                                 ElseIf _parameters.CuSumRestart = 1 Then
-                                    Displacement = _parameters.CusumH / 2
+                                    LowerCusum = _parameters.CusumH / 2
                                 End If
                             End If
                         End If
@@ -125,21 +125,21 @@ Partial Friend NotInheritable Class ControlChartBuilder
             If _points(_pointIndex).Count > 0 And Phase > 0 Then
                 ' This is the sigma of a subgroup mean. For example, 2 / Sqrt(4) = 1, so a
                 ' multiplier of 3 puts the limits at the mean plus and minus 3.
-                Sensitivity = CorrelationMatrix(Phase, Mode) / Math.Sqrt(_points(_pointIndex).Count)
+                StatisticSigma = CorrelationMatrix(Phase, Mode) / Math.Sqrt(_points(_pointIndex).Count)
                 If _parameters.FixedMeanInt = 0 Then
                     _parameters.Mean(Phase) = MeanTable(Phase, 1)
                 Else
                     _parameters.Mean(Phase) = MeanTable(Phase, 0)
                 End If
                 If _parameters.PrimaryFlag = 1 Then
-                    LimitWidth = _parameters.PrimaryMult * Sensitivity
+                    LimitWidth = _parameters.PrimaryMult * StatisticSigma
                     _points(_pointIndex).XPriLimits.Upper = _parameters.Mean(Phase) + LimitWidth
                     _points(_pointIndex).XPriLimits.Lower = _parameters.Mean(Phase) - LimitWidth
                     MathHelper.Update(_points(_pointIndex).XPriLimits.Upper, XLimitsMin, XLimitsMax)
                     MathHelper.Update(_points(_pointIndex).XPriLimits.Lower, XLimitsMin, XLimitsMax)
                 End If
                 If _parameters.SecondaryFlag = 1 Then
-                    LimitWidth = _parameters.SecondaryMult * Sensitivity
+                    LimitWidth = _parameters.SecondaryMult * StatisticSigma
                     _points(_pointIndex).XSecLimits.Upper = _parameters.Mean(Phase) + LimitWidth
                     _points(_pointIndex).XSecLimits.Lower = _parameters.Mean(Phase) - LimitWidth
                     MathHelper.Update(_points(_pointIndex).XSecLimits.Upper, XLimitsMin, XLimitsMax)
@@ -157,7 +157,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                     Else
                         Weight = MathHelper2.GetC2(_points(_pointIndex).Count, ResidualValues)
                     End If
-                    Sensitivity = Weight * CorrelationMatrix(Phase, Mode)
+                    StatisticSigma = Weight * CorrelationMatrix(Phase, Mode)
                 Else
                     If _points(_pointIndex).Count = _parameters.MaxCount Then
                         MaxValue = _parameters.FirstMeanConstant
@@ -166,10 +166,10 @@ Partial Friend NotInheritable Class ControlChartBuilder
                         MaxValue = MathHelper2.GetF1(_points(_pointIndex).Count, OriginX)
                     End If
                     _parameters.Mean(Phase) = Heatmap(Phase, Mode)
-                    Sensitivity = MaxValue * CorrelationMatrix(Phase, Mode)
+                    StatisticSigma = MaxValue * CorrelationMatrix(Phase, Mode)
                 End If
                 If _parameters.PrimaryFlag = 1 Then
-                    LimitWidth = _parameters.PrimaryMult * Sensitivity
+                    LimitWidth = _parameters.PrimaryMult * StatisticSigma
                     _points(_pointIndex).Rprilimits.Upper = _parameters.Mean(Phase) + LimitWidth
                     ' A spread cannot be negative, so a lower limit below zero is clamped. For
                     ' example, a center of 2 and a half-width of 3 give 0, not -1.
@@ -182,7 +182,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
                     MathHelper.Update(_points(_pointIndex).Rprilimits.Lower, RLimitsMin, RLimitsMax)
                 End If
                 If _parameters.SecondaryFlag = 1 Then
-                    LimitWidth = _parameters.SecondaryMult * Sensitivity
+                    LimitWidth = _parameters.SecondaryMult * StatisticSigma
                     _points(_pointIndex).RSecLimits.Upper = _parameters.Mean(Phase) + LimitWidth
                     If _parameters.Mean(Phase) - LimitWidth < 0 Then
                         _points(_pointIndex).RSecLimits.Lower = 0

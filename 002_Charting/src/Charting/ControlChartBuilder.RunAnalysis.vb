@@ -28,15 +28,15 @@ Partial Friend NotInheritable Class ControlChartBuilder
                   End If
                   MajorTicks = 0
                   Epsilon = 0
-                  Radian = 0
-                  Gain = 0
-                  Attenuation = 0
-                  Lambda = Math.Sqrt(_parameters.MaxCount)
+                  SdSum = 0
+                  SsCountSum = 0
+                  SsTotalSum = 0
+                  SqrtMaxCount = Math.Sqrt(_parameters.MaxCount)
                   ' The limits are the centre plus or minus Norm times sigma over the square root
                   ' of the subgroup size. For example, a centre of 10, Norm 3, sigma 2 and size 4
                   ' give limits of 7 to 13.
-                  UpperTrimLimit = ErrorMatrix(Phase, 1) + Norm * ChartStats(Phase, Mode) / Lambda
-                  LowerTrimLimit = ErrorMatrix(Phase, 1) - Norm * ChartStats(Phase, Mode) / Lambda
+                  UpperTrimLimit = ErrorMatrix(Phase, 1) + Norm * ChartStats(Phase, Mode) / SqrtMaxCount
+                  LowerTrimLimit = ErrorMatrix(Phase, 1) - Norm * ChartStats(Phase, Mode) / SqrtMaxCount
                   ColumnSpan = 0
                   Gradient = 0
                   CountTotal = 0
@@ -66,10 +66,10 @@ Partial Friend NotInheritable Class ControlChartBuilder
                                                 ' count in MajorTicks, so they pull the average
                                                 ' down.
                                                 If _points(_pointIndex).StandardDeviation > 0 Then
-                                                      Radian += _points(_pointIndex).StandardDeviation
+                                                      SdSum += _points(_pointIndex).StandardDeviation
                                                 End If
-                                                Attenuation += _points(_pointIndex).SSTotal
-                                                Gain += _points(_pointIndex).SsTotalCount
+                                                SsTotalSum += _points(_pointIndex).SSTotal
+                                                SsCountSum += _points(_pointIndex).SsTotalCount
                                           End If
                                     Else
                                           ' An out-of-limit value is marked so that PreviousXbar keeps
@@ -98,10 +98,10 @@ Partial Friend NotInheritable Class ControlChartBuilder
                                           MajorTicks += 1
                                           Epsilon += _points(_pointIndex).Range
                                           If _points(_pointIndex).StandardDeviation > 0 Then
-                                                Radian += _points(_pointIndex).StandardDeviation
+                                                SdSum += _points(_pointIndex).StandardDeviation
                                           End If
-                                          Attenuation += _points(_pointIndex).SSTotal
-                                          Gain += _points(_pointIndex).SsTotalCount
+                                          SsTotalSum += _points(_pointIndex).SSTotal
+                                          SsCountSum += _points(_pointIndex).SsTotalCount
                                           ColumnSpan += 1
                                           Gradient += _points(_pointIndex).xbar * _points(_pointIndex).Count
                                           CountTotal += _points(_pointIndex).Count
@@ -119,29 +119,29 @@ Partial Friend NotInheritable Class ControlChartBuilder
                   Next
                   AppHelpers.Tick()
                   If MajorTicks > 0 Then
-                        Radian /= MajorTicks
+                        SdSum /= MajorTicks
                         Epsilon /= MajorTicks
                   Else
-                        Radian = 0
+                        SdSum = 0
                         Epsilon = 0
                   End If
                   For LineIndex = 1 To 3
                         ProjectionMatrix(Phase, LineIndex) = Epsilon
-                        SdStats(Phase, LineIndex) = Radian
+                        SdStats(Phase, LineIndex) = SdSum
                   Next
                   ' The pooled sigma is the square root of SSTotal over SsTotalCount. It needs
-                  ' Gain above 1, otherwise it is set to 0.
-                  If Gain > 1 Then
-                        Shift = Attenuation / Gain
-                        ChartStats(Phase, 1) = Math.Sqrt(Shift)
+                  ' SsCountSum above 1, otherwise it is set to 0.
+                  If SsCountSum > 1 Then
+                        PooledVariance = SsTotalSum / SsCountSum
+                        ChartStats(Phase, 1) = Math.Sqrt(PooledVariance)
                   Else
-                        Shift = 0
+                        PooledVariance = 0
                         ChartStats(Phase, 1) = 0
                   End If
                   AppHelpers.Tick()
                   ' These are sigma estimates from the average standard deviation and the average
                   ' range. MinY and Mean must be nonzero.
-                  ChartStats(Phase, 3) = Radian / MinY
+                  ChartStats(Phase, 3) = SdSum / MinY
                   ChartStats(Phase, 2) = Epsilon / Mean
             Next
             AppHelpers.Tick()
@@ -184,16 +184,16 @@ Partial Friend NotInheritable Class ControlChartBuilder
                               ' times mean squared) over (n minus 1). For example, 2, 4 and 6 give
                               ' (56 - 48) / 2 = 4, so sigma is 2. With only one value in limits
                               ' the divisor is 0.
-                              Dispersion = (YValues(Phase) - ZValues(Phase) * ZValues(Phase) * XValues(Phase)) / (XValues(Phase) - 1)
-                              Dispersion = Math.Sqrt(Dispersion)
+                              SampleSd = (YValues(Phase) - ZValues(Phase) * ZValues(Phase) * XValues(Phase)) / (XValues(Phase) - 1)
+                              SampleSd = Math.Sqrt(SampleSd)
                               ' The sample deviation is divided by the unbiasing constant for the
                               ' number of values kept.
                               MinX = MathHelper2.UnbiasingConstant(XValues(Phase))
-                              TrimSigma = Dispersion / MinX
+                              TrimSigma = SampleSd / MinX
                               TrimCenter = ZValues(Phase)
                               ErrorMatrix(Phase, 1) = TrimCenter
                               ChartStats(Phase, 1) = TrimSigma
-                              SdStats(Phase, 1) = Dispersion
+                              SdStats(Phase, 1) = SampleSd
                         Else
                               ErrorMatrix(Phase, 1) = 0
                               ChartStats(Phase, 1) = 0

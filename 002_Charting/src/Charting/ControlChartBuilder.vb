@@ -60,8 +60,8 @@ Namespace Charting
 		Private Tolerance As Double
 		Private Ratio As Double
 		Private Spacing As Double
-		Private Slope As Double
-		Private Intercept As Double
+		Private CusumPlotMax As Double
+		Private CusumPlotMin As Double
 		Private SeriesValues() As Double
 		Private Sigma As Double
 		Private Mean As Double
@@ -210,12 +210,12 @@ Namespace Charting
 		Private ParameterCodes() As Integer
 		Private Gradient As Double
 		Private Curvature As Double
-		Private Skewness As Double
+		Private LimitLower As Double
 		Private CountsPerGroup() As Integer
 		Private Kurtosis As Double
 		Private Eccentricity As Double
 		Private Centroid As Double
-		Private Radius As Double
+		Private LimitUpper As Double
 		Private _parameters As QCXbarParmsType
 		Private Reserved As Integer
 		Private IsLocked As Boolean
@@ -241,22 +241,22 @@ Namespace Charting
 		Private Buckets As Integer
 		Private Norm As Double
 		Private Pivot As Integer
-		Private Lambda As Double
+		Private SqrtMaxCount As Double
 		Private Repeats As Integer
 		Private TitleFontName As String
 		Private AxisFormat As String
-		Private Tilt As Double
+		Private RangeSum As Double
 		Private _messages() As String
 		Private _rulers() As RulerType
 		Private ThicknessPx As Integer
 		Private GridStep As Integer
-		Private Zoom As Double
+		Private SquaredDeviation As Double
 		Private DataRanges() As Double
 		Private Heatmap(,) As Double
-		Private Exponent As Double
-		Private Base As Double
+		Private SdPlotMax As Double
+		Private SdPlotMin As Double
 		Private DistanceMatrix(,) As Double
-		Private Radian As Double
+		Private SdSum As Double
 		Private SdStats(,) As Double
 		Private SdMax As Double
 		Private SdMin As Double
@@ -270,7 +270,7 @@ Namespace Charting
 		Private CorrelationMatrix(,) As Double
 		Private BaseValues(,) As Double
 		Private ChartStats(,) As Double
-		Private Sensitivity As Double
+		Private StatisticSigma As Double
 		Private ScatterPlots() As ScatterPlotType
 		Private Label As String
 		Private ScatterBuilder As ScatPlotMakeType
@@ -280,18 +280,18 @@ Namespace Charting
 		Private Thresholds() As Double
 		Private Momentum() As Double
 		Private Bins() As Integer
-		Private Gain As Double
-		Private Attenuation As Double
+		Private SsCountSum As Double
+		Private SsTotalSum As Double
 		Private Mode As Integer
-		Private Dispersion As Double
+		Private SampleSd As Double
 		Private GridIndices(,) As Integer
 		Private Counter As Integer
-		Private Velocity As Double
-		Private Acceleration As Double
-		Private Position As Double
-		Private Displacement As Double
+		Private PooledExpected As Double
+		Private PooledObserved As Double
+		Private UpperCusum As Double
+		Private LowerCusum As Double
 		Private Timeline() As Double
-		Private Shift As Double
+		Private PooledVariance As Double
 		Private ShapiroW As Double
 		Private ShapiroProb As Double
 		Private LimitWidth As Double
