@@ -71,7 +71,7 @@ Namespace Charting
             SortOrder = New Integer(Iterations) {}
             Ranks = New Integer(Iterations) {}
 
-            Priors = New Double(_chartParams.NumVars) {}
+            SubgroupValues = New Double(_chartParams.NumVars) {}
 
             _chartParams.mincount = New Integer(Iterations) {}
             _chartParams.XCenter = New Double(Iterations) {}
@@ -183,12 +183,12 @@ Namespace Charting
                         ' and a row before all segments keeps -1. With segment 1 on rows 1-10 and
                         ' segment 2 on rows 21-30, row 25 gets 2, row 35 gets -2 and row 15 gets
                         ' -1.
-                        For FontSize = 1 To _chartParams.CalcRows.NumSegments
-                            If _chartParams.CalcRows.rFirst(FontSize) <= subgroupRow Then
-                                If subgroupRow <= _chartParams.CalcRows.RLast(FontSize) Then
-                                    _xbarRecords(_chartParams.obscount).Segment = FontSize
+                        For ItemIndex = 1 To _chartParams.CalcRows.NumSegments
+                            If _chartParams.CalcRows.rFirst(ItemIndex) <= subgroupRow Then
+                                If subgroupRow <= _chartParams.CalcRows.RLast(ItemIndex) Then
+                                    _xbarRecords(_chartParams.obscount).Segment = ItemIndex
                                 Else
-                                    _xbarRecords(_chartParams.obscount).Segment = 0 - FontSize
+                                    _xbarRecords(_chartParams.obscount).Segment = 0 - ItemIndex
                                 End If
                             End If
                         Next
@@ -223,7 +223,7 @@ Namespace Charting
                         End If
 
                         SeriesIndex = 0
-                        Conductance = 0.0
+                        SubgroupMean = 0.0
                         SubgroupMin = 1.7E+308
                         SubgroupMax = -1.7E+308
                         With _xbarRecords(_pointIndex)
@@ -232,15 +232,15 @@ Namespace Charting
                             ' present; element 0 is unused.
                             ReDim Preserve .RawData(_chartParams.NumVars)
 
-                            For FontSize = 1 To _chartParams.NumVars
-                                If VisibilityFlags(FontSize) = False Then
-                                    CellValue = CDbl(Attributes(FontSize))
-                                    Priors(FontSize) = CellValue
+                            For ItemIndex = 1 To _chartParams.NumVars
+                                If VisibilityFlags(ItemIndex) = False Then
+                                    CellValue = CDbl(Attributes(ItemIndex))
+                                    SubgroupValues(ItemIndex) = CellValue
                                     'min/max of variable
                                     MathHelper.TrackMinMax(CellValue, ValueMin, ValueMax)
                                     'min/max of subgroup values
                                     MathHelper.TrackMinMax(CellValue, SubgroupMin, SubgroupMax)
-                                    Conductance = Conductance + Priors(FontSize)
+                                    SubgroupMean = SubgroupMean + SubgroupValues(ItemIndex)
                                     SeriesIndex = SeriesIndex + 1
                                     .RawData(SeriesIndex) = CellValue
                                 End If
@@ -254,16 +254,16 @@ Namespace Charting
                             If _currentIndex > 0 Then
                                 _chartParams.Count(_currentIndex) += 1
                                 Clusters(_currentIndex) += SeriesIndex
-                                ' Conductance still holds the subgroup sum here, not yet divided
+                                ' SubgroupMean still holds the subgroup sum here, not yet divided
                                 ' into the mean, so Mesh over Clusters later gives the mean of all
                                 ' individual values weighted by subgroup size; moving this below
                                 ' the division would average subgroup means instead.
-                                Mesh(_currentIndex, 1) += Conductance
+                                Mesh(_currentIndex, 1) += SubgroupMean
                                 RowWeights(_currentIndex) += .Range
                             End If
                             .Count = SeriesIndex
-                            Conductance = Conductance / SeriesIndex
-                            .xbar = Conductance
+                            SubgroupMean = SubgroupMean / SeriesIndex
+                            .xbar = SubgroupMean
 
                             ' -1.7E+308 marks moving-average and EWMA values and limits as not yet
                             ' computed.
@@ -311,16 +311,16 @@ Namespace Charting
 
                                 RowCount = 0
                                 .StandardDeviation = 0.0
-                                For FontSize = 1 To _chartParams.NumVars
-                                    If VisibilityFlags(FontSize) = False Then
-                                        Ceiling = Priors(FontSize) - Conductance
-                                        Ceiling = Ceiling * Ceiling
-                                        .SSTotal += Ceiling
+                                For ItemIndex = 1 To _chartParams.NumVars
+                                    If VisibilityFlags(ItemIndex) = False Then
+                                        SquaredDeviation = SubgroupValues(ItemIndex) - SubgroupMean
+                                        SquaredDeviation = SquaredDeviation * SquaredDeviation
+                                        .SSTotal += SquaredDeviation
                                         If _currentIndex > 0 Then
-                                            Histogram(_currentIndex) += Ceiling
+                                            Histogram(_currentIndex) += SquaredDeviation
                                         End If
 
-                                        .StandardDeviation += Ceiling
+                                        .StandardDeviation += SquaredDeviation
                                         ' RowCount flags that one value was already seen, so
                                         ' SsTotalCount and Quartiles grow by one for each present
                                         ' value after the first, that is by n - 1 per subgroup;
@@ -359,9 +359,9 @@ Namespace Charting
                                     If _currentIndex > 0 Then
                                         XData(_currentIndex) += 1
 
-                                        ErrorData(_currentIndex) += Priors(1)
+                                        ErrorData(_currentIndex) += SubgroupValues(1)
 
-                                        YData(_currentIndex) += Priors(1) * Priors(1)
+                                        YData(_currentIndex) += SubgroupValues(1) * SubgroupValues(1)
                                     End If
 
                                 End If
@@ -407,12 +407,12 @@ Namespace Charting
                                 _xbarRecords(_chartParams.obscount).Segment = -1
                                 ' Same segment rule as grid input; only positive segments feed the
                                 ' per-segment totals below.
-                                For FontSize = 1 To _chartParams.CalcRows.NumSegments
-                                    If _chartParams.CalcRows.rFirst(FontSize) <= DegreesOfFreedom Then
-                                        If DegreesOfFreedom <= _chartParams.CalcRows.RLast(FontSize) Then
-                                            _xbarRecords(_chartParams.obscount).Segment = FontSize
+                                For ItemIndex = 1 To _chartParams.CalcRows.NumSegments
+                                    If _chartParams.CalcRows.rFirst(ItemIndex) <= DegreesOfFreedom Then
+                                        If DegreesOfFreedom <= _chartParams.CalcRows.RLast(ItemIndex) Then
+                                            _xbarRecords(_chartParams.obscount).Segment = ItemIndex
                                         Else
-                                            _xbarRecords(_chartParams.obscount).Segment = 0 - FontSize
+                                            _xbarRecords(_chartParams.obscount).Segment = 0 - ItemIndex
                                         End If
                                     End If
                                 Next
@@ -442,24 +442,24 @@ Namespace Charting
                                 End If
 
                                 SeriesIndex = 0
-                                Conductance = 0.0
+                                SubgroupMean = 0.0
                                 SubgroupMin = 1.7E+308
                                 SubgroupMax = -1.7E+308
                                 With _xbarRecords(_pointIndex)
 
                                     ReDim Preserve .RawData(_chartParams.NumVars)
 
-                                    For FontSize = 1 To _chartParams.NumVars
-                                        If valueRecords(FontSize).IsMissing = False Then
+                                    For ItemIndex = 1 To _chartParams.NumVars
+                                        If valueRecords(ItemIndex).IsMissing = False Then
                                             ' VarNo maps the variable position to its slot in
                                             ' Attributes.
-                                            CellValue = CDbl(Attributes(valueRecords(FontSize).VarNo))
-                                            Priors(FontSize) = CellValue
+                                            CellValue = CDbl(Attributes(valueRecords(ItemIndex).VarNo))
+                                            SubgroupValues(ItemIndex) = CellValue
                                             'min/max of variable
                                             MathHelper.TrackMinMax(CellValue, ValueMin, ValueMax)
                                             'min/max of subgroup values
                                             MathHelper.TrackMinMax(CellValue, SubgroupMin, SubgroupMax)
-                                            Conductance = Conductance + Priors(FontSize)
+                                            SubgroupMean = SubgroupMean + SubgroupValues(ItemIndex)
                                             SeriesIndex = SeriesIndex + 1
                                             .RawData(SeriesIndex) = CellValue
                                         End If
@@ -476,12 +476,12 @@ Namespace Charting
                                         ' As with grid input, the sum is added before the
                                         ' division, so the segment centre is the mean of all
                                         ' individual values, not of subgroup means.
-                                        Mesh(_currentIndex, 1) += Conductance
+                                        Mesh(_currentIndex, 1) += SubgroupMean
                                         RowWeights(_currentIndex) += .Range
                                     End If
                                     .Count = SeriesIndex
-                                    Conductance = Conductance / SeriesIndex
-                                    .xbar = Conductance
+                                    SubgroupMean = SubgroupMean / SeriesIndex
+                                    .xbar = SubgroupMean
 
                                     If _chartParams.ShowMA = 1 Then
                                         .Ewmaxbar = -1.7E+308
@@ -525,15 +525,15 @@ Namespace Charting
 
                                         RowCount = 0
                                         .StandardDeviation = 0.0
-                                        For FontSize = 1 To _chartParams.NumVars
-                                            If valueRecords(FontSize).IsMissing = False Then
-                                                Ceiling = Priors(FontSize) - Conductance
-                                                Ceiling = Ceiling * Ceiling
-                                                .SSTotal += Ceiling
+                                        For ItemIndex = 1 To _chartParams.NumVars
+                                            If valueRecords(ItemIndex).IsMissing = False Then
+                                                SquaredDeviation = SubgroupValues(ItemIndex) - SubgroupMean
+                                                SquaredDeviation = SquaredDeviation * SquaredDeviation
+                                                .SSTotal += SquaredDeviation
                                                 If _currentIndex > 0 Then
-                                                    Histogram(_currentIndex) += Ceiling
+                                                    Histogram(_currentIndex) += SquaredDeviation
                                                 End If
-                                                .StandardDeviation += Ceiling
+                                                .StandardDeviation += SquaredDeviation
                                                 ' SsTotalCount and Quartiles grow by n - 1 per
                                                 ' subgroup, the subgroup's degrees of freedom.
                                                 If RowCount = 1 Then
@@ -568,9 +568,9 @@ Namespace Charting
                                             If _currentIndex > 0 Then
                                                 XData(_currentIndex) += 1
 
-                                                ErrorData(_currentIndex) += Priors(1)
+                                                ErrorData(_currentIndex) += SubgroupValues(1)
 
-                                                YData(_currentIndex) += Priors(1) * Priors(1)
+                                                YData(_currentIndex) += SubgroupValues(1) * SubgroupValues(1)
                                             End If
 
                                         End If
@@ -665,12 +665,12 @@ Namespace Charting
                     Quantile = 0.0
                     If _chartParams.CalcRows.Method = 1 Or _chartParams.CalcRows.Method = 3 Then
                         If _chartParams.First > 1 Then
-                            InterceptValue = Lambda
+                            PreviousXbar = Lambda
                         Else
-                            InterceptValue = -1.7E+308
+                            PreviousXbar = -1.7E+308
                         End If
                     Else
-                        InterceptValue = -1.7E+308
+                        PreviousXbar = -1.7E+308
                     End If
                     ' Individuals: each point's range is the absolute difference from the previous
                     ' present value in the same segment. Values 5, 8 and 6 give ranges 3 and 2,
@@ -683,12 +683,12 @@ Namespace Charting
                         End If
 
                         If _xbarRecords(_pointIndex).Segment = _currentIndex Then
-                            Momentum = _xbarRecords(_pointIndex).xbar
+                            CurrentXbar = _xbarRecords(_pointIndex).xbar
                             ' When either side is the -1.7E+308 marker the range itself gets the
                             ' marker and is left out of the average.
-                            If (InterceptValue <> -1.7E+308) And (Momentum <> -1.7E+308) Then
+                            If (PreviousXbar <> -1.7E+308) And (CurrentXbar <> -1.7E+308) Then
                                 Marker = Marker + 1
-                                _xbarRecords(_pointIndex).Range = Math.Abs(InterceptValue - Momentum)
+                                _xbarRecords(_pointIndex).Range = Math.Abs(PreviousXbar - CurrentXbar)
                                 MathHelper.TrackMinMax(_xbarRecords(_pointIndex).Range, RangePlotMin, RangePlotMax)
                                 Quantile = Quantile + _xbarRecords(_pointIndex).Range
                             Else
@@ -696,7 +696,7 @@ Namespace Charting
                             End If
                             ' A missing value does not break the chain; the next present value is
                             ' compared with the last present one.
-                            If Momentum <> -1.7E+308 Then InterceptValue = Momentum
+                            If CurrentXbar <> -1.7E+308 Then PreviousXbar = CurrentXbar
                         End If
                     Next
 
@@ -838,12 +838,12 @@ Namespace Charting
                 ScaleMatrix(_currentIndex, 2) = CovarianceMatrix(_currentIndex, 2) / Weight
                 ScaleMatrix(_currentIndex, 3) = Distances(_currentIndex, 3) / OriginX
                 ScaleMatrix(_currentIndex, 1) = Distances(_currentIndex, 1)
-                For FontSize = 1 To 3
+                For ItemIndex = 1 To 3
 
-                    OffsetMatrix(_currentIndex, FontSize) = ScaleMatrix(_currentIndex, FontSize)
-                    Transform(_currentIndex, FontSize) = Distances(_currentIndex, FontSize)
-                    Mesh(_currentIndex, FontSize) = Lattice(_currentIndex, FontSize)
-                    Matrix(_currentIndex, FontSize) = CovarianceMatrix(_currentIndex, FontSize)
+                    OffsetMatrix(_currentIndex, ItemIndex) = ScaleMatrix(_currentIndex, ItemIndex)
+                    Transform(_currentIndex, ItemIndex) = Distances(_currentIndex, ItemIndex)
+                    Mesh(_currentIndex, ItemIndex) = Lattice(_currentIndex, ItemIndex)
+                    Matrix(_currentIndex, ItemIndex) = CovarianceMatrix(_currentIndex, ItemIndex)
 
                 Next
 

@@ -56,13 +56,13 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
         If _chartParams.PrimaryFlag + _chartParams.SecondaryFlag = 0 Then Exit Sub
         ' compute Limits for XBARs
-        Horizon = -1.7E+308
+        XLimitsMax = -1.7E+308
         ' Each span starts at the opposite extremes, so the first real limit passed to TestMaxMin
         ' falls inside it.
-        Drift = -Horizon
-        Eigenvalue = -1.7E+308
+        XLimitsMin = -XLimitsMax
+        RLimitsMax = -1.7E+308
         ' The R or S limits keep a separate span from the X-bar limits.
-        Kurtosis = -Eigenvalue
+        RLimitsMin = -RLimitsMax
 
         For _pointIndex = 1 To _chartParams.obscount
             If _pointIndex Mod 1000 = 0 Then
@@ -86,16 +86,16 @@ Partial Friend NotInheritable Class ChartReportBuilder3
                     Dispersion = _chartParams.PrimaryMult * Hue
                     _xbarRecords(_pointIndex).XPriLimits.Upper = _chartParams.Mean(_currentIndex) + Dispersion
                     _xbarRecords(_pointIndex).XPriLimits.Lower = _chartParams.Mean(_currentIndex) - Dispersion
-                    Call MathHelper.TestMaxMin(_xbarRecords(_pointIndex).XPriLimits.Upper, Drift, Horizon)
-                    Call MathHelper.TestMaxMin(_xbarRecords(_pointIndex).XPriLimits.Lower, Drift, Horizon)
+                    Call MathHelper.TestMaxMin(_xbarRecords(_pointIndex).XPriLimits.Upper, XLimitsMin, XLimitsMax)
+                    Call MathHelper.TestMaxMin(_xbarRecords(_pointIndex).XPriLimits.Lower, XLimitsMin, XLimitsMax)
                 End If
 
                 If _chartParams.SecondaryFlag = 1 Then
                     Dispersion = _chartParams.SecondaryMult * Hue
                     _xbarRecords(_pointIndex).XSecLimits.Upper = _chartParams.Mean(_currentIndex) + Dispersion
                     _xbarRecords(_pointIndex).XSecLimits.Lower = _chartParams.Mean(_currentIndex) - Dispersion
-                    Call MathHelper.TestMaxMin(_xbarRecords(_pointIndex).XSecLimits.Upper, Drift, Horizon)
-                    Call MathHelper.TestMaxMin(_xbarRecords(_pointIndex).XSecLimits.Lower, Drift, Horizon)
+                    Call MathHelper.TestMaxMin(_xbarRecords(_pointIndex).XSecLimits.Upper, XLimitsMin, XLimitsMax)
+                    Call MathHelper.TestMaxMin(_xbarRecords(_pointIndex).XSecLimits.Lower, XLimitsMin, XLimitsMax)
                 End If
 
                 ' Now compute limits for ranges (or std deviations)
@@ -132,16 +132,16 @@ Partial Friend NotInheritable Class ChartReportBuilder3
                     ' A range cannot be negative, so the lower limit is floored at zero. For
                     ' example, a mean of 2 with a spread of 3 gives 0, not -1.
                     If _chartParams.Mean(_currentIndex) - Dispersion < 0 Then _xbarRecords(_pointIndex).Rprilimits.Lower = 0 Else _xbarRecords(_pointIndex).Rprilimits.Lower = _chartParams.Mean(_currentIndex) - Dispersion
-                    Call MathHelper.TestMaxMin(_xbarRecords(_pointIndex).Rprilimits.Upper, Kurtosis, Eigenvalue)
-                    Call MathHelper.TestMaxMin(_xbarRecords(_pointIndex).Rprilimits.Lower, Kurtosis, Eigenvalue)
+                    Call MathHelper.TestMaxMin(_xbarRecords(_pointIndex).Rprilimits.Upper, RLimitsMin, RLimitsMax)
+                    Call MathHelper.TestMaxMin(_xbarRecords(_pointIndex).Rprilimits.Lower, RLimitsMin, RLimitsMax)
                 End If
 
                 If _chartParams.SecondaryFlag = 1 Then
                     Dispersion = _chartParams.SecondaryMult * Hue
                     _xbarRecords(_pointIndex).RSecLimits.Upper = _chartParams.Mean(_currentIndex) + Dispersion
                     If _chartParams.Mean(_currentIndex) - Dispersion < 0 Then _xbarRecords(_pointIndex).RSecLimits.Lower = 0 Else _xbarRecords(_pointIndex).RSecLimits.Lower = _chartParams.Mean(_currentIndex) - Dispersion
-                    Call MathHelper.TestMaxMin(_xbarRecords(_pointIndex).RSecLimits.Upper, Kurtosis, Eigenvalue)
-                    Call MathHelper.TestMaxMin(_xbarRecords(_pointIndex).RSecLimits.Lower, Kurtosis, Eigenvalue)
+                    Call MathHelper.TestMaxMin(_xbarRecords(_pointIndex).RSecLimits.Upper, RLimitsMin, RLimitsMax)
+                    Call MathHelper.TestMaxMin(_xbarRecords(_pointIndex).RSecLimits.Lower, RLimitsMin, RLimitsMax)
                 End If
 
             End If
@@ -182,11 +182,11 @@ Partial Friend NotInheritable Class ChartReportBuilder3
                     Call ControlChartHelpers.EvaluateRunRules(_currentIndex, _pointIndex, Capacity, _chartParams, Mesh, OffsetMatrix, Matrix, Transform, _xbarRecords, Permutation, _panel)
 
                     ' Only the lowest-numbered test that fired is recorded.
-                    For FontSize = 1 To TickIndex
-                        If Permutation(FontSize) <> 0 Then
+                    For ItemIndex = 1 To TickIndex
+                        If Permutation(ItemIndex) <> 0 Then
                             ' ChartType 1 writes to the X-bar flag, and any other value writes to
                             ' the R or S flag.
-                            If _chartParams.ChartType = 1 Then _xbarRecords(_pointIndex).Xruns = FontSize Else _xbarRecords(_pointIndex).Rruns = FontSize
+                            If _chartParams.ChartType = 1 Then _xbarRecords(_pointIndex).Xruns = ItemIndex Else _xbarRecords(_pointIndex).Rruns = ItemIndex
                             Exit For
                         End If
                     Next

@@ -154,7 +154,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Dim HeKind As PlotData.HeType
 
-    Dim FontSize As Integer
+    Dim ItemIndex As Integer
 
     Dim LineWidth As Integer
 
@@ -186,7 +186,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Dim SlopeValue As Double
 
-    Dim InterceptValue As Double
+    Dim PreviousXbar As Double
 
     Dim PrimaryFactors() As StatisticalTypes.FactorType
 
@@ -434,9 +434,9 @@ Partial Friend NotInheritable Class ChartReportBuilder3
     ' Array to hold vars
     Dim ScoreMatrix(,) As Double
 
-    Dim Eigenvalue As Double
+    Dim RLimitsMax As Double
 
-    Dim Kurtosis As Double
+    Dim RLimitsMin As Double
 
     Dim Ordinal As Integer
 
@@ -462,7 +462,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Dim TickIndex As Integer
 
-    Dim Ceiling As Double
+    Dim SquaredDeviation As Double
 
     Dim TickPositions() As Double
 
@@ -568,7 +568,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Dim Segment As Integer
 
-    Dim Momentum As Double
+    Dim CurrentXbar As Double
 
     Dim Round As Integer
 
@@ -594,7 +594,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Private Viscosity As Double
 
-    Private Conductance As Double
+    Private SubgroupMean As Double
 
     Private MeanPlotMax As Double
 
@@ -616,9 +616,9 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Dim Epoch As Integer
 
-    Dim Horizon As Double
+    Dim XLimitsMax As Double
 
-    Dim Drift As Double
+    Dim XLimitsMin As Double
 
     Dim SubgroupMax As Double
 
@@ -633,7 +633,7 @@ Partial Friend NotInheritable Class ChartReportBuilder3
 
     Dim Likelihoods() As Double
 
-    Dim Priors() As Double
+    Dim SubgroupValues() As Double
 
     Dim Categories() As String
 
