@@ -96,10 +96,10 @@ Partial Friend NotInheritable Class ClusterAnalysis3
 
                 ' These accumulate the sum of squared actual values, the sum of squared residuals,
                 ' and the squared deviations from Sum, which feed the totals after the loop.
-                Exponent = Exponent + PairValues(BlockSize) * PairValues(BlockSize)
-                Drift = Drift + MeanValue * MeanValue
+                ActualSumSquares = ActualSumSquares + PairValues(BlockSize) * PairValues(BlockSize)
+                ResidualSumSquares = ResidualSumSquares + MeanValue * MeanValue
 
-                Inertia = Inertia + (Sum - PairValues(BlockSize)) * (Sum - PairValues(BlockSize))
+                TotalSumSquares = TotalSumSquares + (Sum - PairValues(BlockSize)) * (Sum - PairValues(BlockSize))
 
                 Formula = CStr(Counter) + StringTable2.GetText(50052) + Aliases(Counter)
                 Description = CStr(Status) + StringTable2.GetText(50052) + Aliases(Status)
@@ -126,18 +126,18 @@ Partial Friend NotInheritable Class ClusterAnalysis3
         Formula = ""
         Description = ""
         If (IsCompact = 0) Then
-            If (Exponent > 0.0#) Then
+            If (ActualSumSquares > 0.0#) Then
                 ' This is the ratio of residual to actual sum of squares, and it is 0 when there
                 ' is no actual variation. Its square root is what gets printed.
-                Minimum = Drift / Exponent
+                Minimum = ResidualSumSquares / ActualSumSquares
             Else
                 Minimum = 0.0#
             End If
 
-            If (Inertia > 0.0#) Then
+            If (TotalSumSquares > 0.0#) Then
                 ' The fit is 1 minus residual over total variation, floored at 0. For example,
-                ' Drift 20 and Inertia 80 give 0.75, which prints as 75.
-                Maximum = 1.0# - Drift / Inertia
+                ' ResidualSumSquares 20 and TotalSumSquares 80 give 0.75, which prints as 75.
+                Maximum = 1.0# - ResidualSumSquares / TotalSumSquares
                 If (Maximum < 0.0#) Then Maximum = 0.0#
             Else
                 Maximum = 1.0#
@@ -154,7 +154,7 @@ Partial Friend NotInheritable Class ClusterAnalysis3
 
             ReportPrinter.WriteCell(Labels(25), 0, FormatHelpers.FormatNumber(Baseline, StringTable2.GetText(802553)), Mode, Header)
             If (Row = 0) Then
-                ReportPrinter.WriteCell(Labels(42), 0, FormatHelpers.FormatNumber(Drift, StringTable2.GetText(802553)), Mode, Header)
+                ReportPrinter.WriteCell(Labels(42), 0, FormatHelpers.FormatNumber(ResidualSumSquares, StringTable2.GetText(802553)), Mode, Header)
             End If
             If (Minimum <> -1.7E+308) Then
                 ReportPrinter.WriteCell(Labels(19), 0, FormatHelpers.FormatNumber(System.Math.Sqrt(System.Math.Abs(Minimum)), StringTable2.GetText(802553)), Mode, Header)

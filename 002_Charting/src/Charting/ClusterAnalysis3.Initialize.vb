@@ -131,15 +131,15 @@ get7_next:
 		For CurrentColumn = 1 To Count
 			Counter = BlockStarts(Offsets(CurrentColumn))
 			Total = BlockEnds(Offsets(CurrentColumn))
-			Mass = 0
+			PairDistance = 0
 			' This is the Euclidean distance between the pair's two columns over the first
 			' RowCount rows.
 			For CurrentRow = 1 To RowCount
-				MinDistance = _dataMatrix(CurrentRow, Counter) - _dataMatrix(CurrentRow, Total)
-				Mass += MinDistance * MinDistance
+				ColumnDifference = _dataMatrix(CurrentRow, Counter) - _dataMatrix(CurrentRow, Total)
+				PairDistance += ColumnDifference * ColumnDifference
 			Next
-			Mass = Sqrt(Mass)
-			Targets(CurrentColumn) = Mass
+			PairDistance = Sqrt(PairDistance)
+			Targets(CurrentColumn) = PairDistance
 			If CurrentColumn > 1 Then
 				' Degrees counts the non-decreasing steps out of Choice = Count - 1 comparisons.
 				If Targets(CurrentColumn) >= Targets(CurrentColumn - 1) Then Degrees += 1

@@ -4,7 +4,7 @@ Friend NotInheritable Partial Class ClusterAnalysis3
 	Private ObjectCount As Integer 'cluster
 	Private VariableCount As Integer 'doutwiz
 	Private DataMatrix As Double(,) 'dp
-	Private MinDistance As Double 'dpmean
+	Private ColumnDifference As Double
 	Private MaxDistance As Double 'dpsd
 	Private ScaleFactor As Double 'eucd
 	Private ItemCount As Integer 'grps
@@ -157,7 +157,7 @@ Friend NotInheritable Partial Class ClusterAnalysis3
 	Private Rounds As Integer
 	Private Batch As Integer
 	Private Offsets() As Integer
-	Private Mass As Double
+	Private PairDistance As Double
 	Private IsCompact As Integer
 	Private ScatterPlots() As ChartStructures.ScatterPlotType
 	Private Title As String
@@ -173,13 +173,13 @@ Friend NotInheritable Partial Class ClusterAnalysis3
 	Private Gamma As Double
 	Private Centers() As Double
 	Private Projection(,) As Double
-	Private Drift As Double
+	Private ResidualSumSquares As Double
 	Private Norms As Double()
-	Private Exponent As Double
+	Private ActualSumSquares As Double
 	Private Baseline As Double
 	Private Intercept As Double
 	Private Slope As Double
-	Private Inertia As Double
+	Private TotalSumSquares As Double
 	Private Degrees As Integer
 	Private Coefficients(,) As Double
 	Private Factors() As StatisticalTypes.FactorType
