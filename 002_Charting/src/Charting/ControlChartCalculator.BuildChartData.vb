@@ -101,20 +101,20 @@ Partial Friend NotInheritable Class ControlChartCalculator
         Residual = New Double(Seed) {}
         ' Minimum trackers start at +1.7E+308 and maximum trackers at -1.7E+308, so the first
         ' UpdateRange call replaces both. -1.7E+308 also marks "no value" in later fields.
-        Bias = 1.7E+308
-        MaxUpper = -1.7E+308
-        MeanPlotMin = Bias
-        MeanPlotMax = MaxUpper
-        Learning = 1.7E+308
-        Momentum = -1.7E+308
+        RangePlotMin = 1.7E+308
+        RangePlotMax = -1.7E+308
+        MeanPlotMin = RangePlotMin
+        MeanPlotMax = RangePlotMax
+        SdMin = 1.7E+308
+        SdMax = -1.7E+308
         ' mincount starts at the largest possible count, so the smallest count seen in a segment
         ' replaces it.
         For SegmentIndex = 1 To SegmentCount
             _chartParams.mincount(SegmentIndex) = _chartParams.NumVars
         Next
         _chartParams.MaxCount = 0
-        PValue = -1.7E+308
-        Tolerance = 1.7E+308
+        ValueMax = -1.7E+308
+        ValueMin = 1.7E+308
         RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _labels(34))
         If _chartParams.InputType = 0 Then
             Arguments = New Object(_chartParams.SubgroupSize) {}
@@ -176,38 +176,38 @@ Partial Friend NotInheritable Class ControlChartCalculator
                     Else
                         Descriptions(_chartParams.obscount) = ""
                     End If
-                    FontSize = 0
-                    Lift = 0.0R
-                    Humidity = 1.7E+308
-                    Density = -1.7E+308
+                    ValueCount = 0
+                    SubgroupMean = 0.0R
+                    SubgroupMin = 1.7E+308
+                    SubgroupMax = -1.7E+308
                     ReDim Preserve _subgroups(SubgroupIndex).RawData(_chartParams.NumVars)
                     For PageNumber = 1 To _chartParams.NumVars
                         If Masks(PageNumber) = False Then
-                            Pivot = CDbl(Arguments(PageNumber))
-                            Frequencies(PageNumber) = Pivot
-                            ' Tolerance and PValue track the overall minimum and maximum of every
-                            ' value read. Humidity and Density track only this row.
-                            MathHelper.UpdateRange(Pivot, Tolerance, PValue)
-                            MathHelper.UpdateRange(Pivot, Humidity, Density)
-                            Lift += Frequencies(PageNumber)
-                            FontSize += 1
-                            _subgroups(SubgroupIndex).RawData(FontSize) = Pivot
+                            CellValue = CDbl(Arguments(PageNumber))
+                            Frequencies(PageNumber) = CellValue
+                            ' ValueMin and ValueMax track the overall minimum and maximum of every
+                            ' value read. SubgroupMin and SubgroupMax track only this row.
+                            MathHelper.UpdateRange(CellValue, ValueMin, ValueMax)
+                            MathHelper.UpdateRange(CellValue, SubgroupMin, SubgroupMax)
+                            SubgroupMean += Frequencies(PageNumber)
+                            ValueCount += 1
+                            _subgroups(SubgroupIndex).RawData(ValueCount) = CellValue
                         End If
                     Next
-                    _subgroups(SubgroupIndex).NumRawData = FontSize
-                    ReDim Preserve _subgroups(SubgroupIndex).RawData(FontSize)
+                    _subgroups(SubgroupIndex).NumRawData = ValueCount
+                    ReDim Preserve _subgroups(SubgroupIndex).RawData(ValueCount)
                     ' This is the spread of the present values in this row; a single value gives
                     ' 0.
-                    _subgroups(SubgroupIndex).Range = Density - Humidity
+                    _subgroups(SubgroupIndex).Range = SubgroupMax - SubgroupMin
                     If SegmentIndex > 0 Then
                         _chartParams.Count(SegmentIndex) += 1
-                        Ids(SegmentIndex) += FontSize
-                        MeanTable(SegmentIndex, 1) += Lift
+                        Ids(SegmentIndex) += ValueCount
+                        MeanTable(SegmentIndex, 1) += SubgroupMean
                         Coefficients(SegmentIndex) += _subgroups(SubgroupIndex).Range
                     End If
-                    _subgroups(SubgroupIndex).Count = FontSize
-                    Lift /= FontSize
-                    _subgroups(SubgroupIndex).xbar = Lift
+                    _subgroups(SubgroupIndex).Count = ValueCount
+                    SubgroupMean /= ValueCount
+                    _subgroups(SubgroupIndex).xbar = SubgroupMean
                     ' The moving-average and EWMA fields start at the -1.7E+308 sentinel; ShowMA
                     ' and ShowEwmaXbar fill the same fields.
                     If _chartParams.ShowMA = 1 Then
@@ -225,25 +225,25 @@ Partial Friend NotInheritable Class ControlChartCalculator
                         _subgroups(SubgroupIndex).ErLimits.Upper = -1.7E+308
                         _subgroups(SubgroupIndex).ErLimits.Lower = -1.7E+308
                     End If
-                    MathHelper.UpdateRange(_subgroups(SubgroupIndex).Range, Bias, MaxUpper)
+                    MathHelper.UpdateRange(_subgroups(SubgroupIndex).Range, RangePlotMin, RangePlotMax)
                     MathHelper.UpdateRange(_subgroups(SubgroupIndex).xbar, MeanPlotMin, MeanPlotMax)
-                    If FontSize > 0 And SegmentIndex > 0 AndAlso FontSize < _chartParams.mincount(SegmentIndex) Then
-                        _chartParams.mincount(SegmentIndex) = FontSize
+                    If ValueCount > 0 And SegmentIndex > 0 AndAlso ValueCount < _chartParams.mincount(SegmentIndex) Then
+                        _chartParams.mincount(SegmentIndex) = ValueCount
                     End If
-                    If FontSize > _chartParams.MaxCount Then _chartParams.MaxCount = FontSize
-                    If SegmentIndex > 0 AndAlso FontSize > Tags(SegmentIndex) Then
-                        Tags(SegmentIndex) = FontSize
+                    If ValueCount > _chartParams.MaxCount Then _chartParams.MaxCount = ValueCount
+                    If SegmentIndex > 0 AndAlso ValueCount > Tags(SegmentIndex) Then
+                        Tags(SegmentIndex) = ValueCount
                     End If
                     If SegmentIndex > 0 Then
                         Slots(SegmentIndex) += 1
                     End If
-                    If FontSize > 1 Then
+                    If ValueCount > 1 Then
                         If SegmentIndex > 0 Then Groups(SegmentIndex) += 1
                         RowCount = 0
                         _subgroups(SubgroupIndex).StandardDeviation = 0.0R
                         For PageNumber = 1 To _chartParams.NumVars
                             If Masks(PageNumber) = False Then
-                                Deviation = Frequencies(PageNumber) - Lift
+                                Deviation = Frequencies(PageNumber) - SubgroupMean
                                 Deviation *= Deviation
                                 _subgroups(SubgroupIndex).SSTotal += Deviation
                                 If SegmentIndex > 0 Then
@@ -262,12 +262,12 @@ Partial Friend NotInheritable Class ControlChartCalculator
                         If _subgroups(SubgroupIndex).StandardDeviation > 0.0R Then
                             ' This is the sample standard deviation with n - 1. Values 2, 4, 6
                             ' give mean 4, squares sum 8 and s = sqrt(8 / 2) = 2.
-                            _subgroups(SubgroupIndex).StandardDeviation = Sqrt(_subgroups(SubgroupIndex).StandardDeviation / (FontSize - 1))
+                            _subgroups(SubgroupIndex).StandardDeviation = Sqrt(_subgroups(SubgroupIndex).StandardDeviation / (ValueCount - 1))
                             If SegmentIndex > 0 Then
-                                Weights(SegmentIndex) += _subgroups(SubgroupIndex).StandardDeviation * _subgroups(SubgroupIndex).StandardDeviation * (FontSize - 1)
-                                Errors(SegmentIndex) += FontSize - 1
+                                Weights(SegmentIndex) += _subgroups(SubgroupIndex).StandardDeviation * _subgroups(SubgroupIndex).StandardDeviation * (ValueCount - 1)
+                                Errors(SegmentIndex) += ValueCount - 1
                             End If
-                            MathHelper.UpdateRange(_subgroups(SubgroupIndex).StandardDeviation, Learning, Momentum)
+                            MathHelper.UpdateRange(_subgroups(SubgroupIndex).StandardDeviation, SdMin, SdMax)
                             If SegmentIndex > 0 Then
                                 Vector(SegmentIndex) += _subgroups(SubgroupIndex).StandardDeviation
                             End If
@@ -344,36 +344,36 @@ Partial Friend NotInheritable Class ControlChartCalculator
                             Else
                                 Descriptions(_chartParams.obscount) = ""
                             End If
-                            FontSize = 0
-                            Lift = 0.0R
-                            Humidity = 1.7E+308
-                            Density = -1.7E+308
+                            ValueCount = 0
+                            SubgroupMean = 0.0R
+                            SubgroupMin = 1.7E+308
+                            SubgroupMax = -1.7E+308
                             ReDim Preserve _subgroups(SubgroupIndex).RawData(_chartParams.NumVars)
                             For PageNumber = 1 To _chartParams.NumVars
                                 If Inputs(PageNumber).IsMissing = False Then
                                     ' VarNo maps chart variable PageNumber to its column in
                                     ' Arguments.
-                                    Pivot = CDbl(Arguments(Inputs(PageNumber).VarNo))
-                                    Frequencies(PageNumber) = Pivot
-                                    MathHelper.UpdateRange(Pivot, Tolerance, PValue)
-                                    MathHelper.UpdateRange(Pivot, Humidity, Density)
-                                    Lift += Frequencies(PageNumber)
-                                    FontSize += 1
-                                    _subgroups(SubgroupIndex).RawData(FontSize) = Pivot
+                                    CellValue = CDbl(Arguments(Inputs(PageNumber).VarNo))
+                                    Frequencies(PageNumber) = CellValue
+                                    MathHelper.UpdateRange(CellValue, ValueMin, ValueMax)
+                                    MathHelper.UpdateRange(CellValue, SubgroupMin, SubgroupMax)
+                                    SubgroupMean += Frequencies(PageNumber)
+                                    ValueCount += 1
+                                    _subgroups(SubgroupIndex).RawData(ValueCount) = CellValue
                                 End If
                             Next
-                            _subgroups(SubgroupIndex).NumRawData = FontSize
-                            ReDim Preserve _subgroups(SubgroupIndex).RawData(FontSize)
-                            _subgroups(SubgroupIndex).Range = Density - Humidity
+                            _subgroups(SubgroupIndex).NumRawData = ValueCount
+                            ReDim Preserve _subgroups(SubgroupIndex).RawData(ValueCount)
+                            _subgroups(SubgroupIndex).Range = SubgroupMax - SubgroupMin
                             If SegmentIndex > 0 Then
                                 _chartParams.Count(SegmentIndex) += 1
-                                Ids(SegmentIndex) += FontSize
-                                MeanTable(SegmentIndex, 1) += Lift
+                                Ids(SegmentIndex) += ValueCount
+                                MeanTable(SegmentIndex, 1) += SubgroupMean
                                 Coefficients(SegmentIndex) += _subgroups(SubgroupIndex).Range
                             End If
-                            _subgroups(SubgroupIndex).Count = FontSize
-                            Lift /= FontSize
-                            _subgroups(SubgroupIndex).xbar = Lift
+                            _subgroups(SubgroupIndex).Count = ValueCount
+                            SubgroupMean /= ValueCount
+                            _subgroups(SubgroupIndex).xbar = SubgroupMean
                             If _chartParams.ShowMA = 1 Then
                                 _subgroups(SubgroupIndex).Ewmaxbar = -1.7E+308
                                 _subgroups(SubgroupIndex).ExLimits.Upper = -1.7E+308
@@ -389,25 +389,25 @@ Partial Friend NotInheritable Class ControlChartCalculator
                                 _subgroups(SubgroupIndex).ErLimits.Upper = -1.7E+308
                                 _subgroups(SubgroupIndex).ErLimits.Lower = -1.7E+308
                             End If
-                            MathHelper.UpdateRange(_subgroups(SubgroupIndex).Range, Bias, MaxUpper)
+                            MathHelper.UpdateRange(_subgroups(SubgroupIndex).Range, RangePlotMin, RangePlotMax)
                             MathHelper.UpdateRange(_subgroups(SubgroupIndex).xbar, MeanPlotMin, MeanPlotMax)
-                            If FontSize > 0 And SegmentIndex > 0 AndAlso FontSize < _chartParams.mincount(SegmentIndex) Then
-                                _chartParams.mincount(SegmentIndex) = FontSize
+                            If ValueCount > 0 And SegmentIndex > 0 AndAlso ValueCount < _chartParams.mincount(SegmentIndex) Then
+                                _chartParams.mincount(SegmentIndex) = ValueCount
                             End If
-                            If FontSize > _chartParams.MaxCount Then _chartParams.MaxCount = FontSize
-                            If SegmentIndex > 0 AndAlso FontSize > Tags(SegmentIndex) Then
-                                Tags(SegmentIndex) = FontSize
+                            If ValueCount > _chartParams.MaxCount Then _chartParams.MaxCount = ValueCount
+                            If SegmentIndex > 0 AndAlso ValueCount > Tags(SegmentIndex) Then
+                                Tags(SegmentIndex) = ValueCount
                             End If
                             If SegmentIndex > 0 Then
                                 Slots(SegmentIndex) += 1
                             End If
-                            If FontSize > 1 Then
+                            If ValueCount > 1 Then
                                 If SegmentIndex > 0 Then Groups(SegmentIndex) += 1
                                 RowCount = 0
                                 _subgroups(SubgroupIndex).StandardDeviation = 0.0R
                                 For PageNumber = 1 To _chartParams.NumVars
                                     If Inputs(PageNumber).IsMissing = False Then
-                                        Deviation = Frequencies(PageNumber) - Lift
+                                        Deviation = Frequencies(PageNumber) - SubgroupMean
                                         Deviation *= Deviation
                                         _subgroups(SubgroupIndex).SSTotal += Deviation
                                         If SegmentIndex > 0 Then Abscissa(SegmentIndex) += Deviation
@@ -420,12 +420,12 @@ Partial Friend NotInheritable Class ControlChartCalculator
                                     End If
                                 Next
                                 If _subgroups(SubgroupIndex).StandardDeviation > 0.0R Then
-                                    _subgroups(SubgroupIndex).StandardDeviation = Sqrt(_subgroups(SubgroupIndex).StandardDeviation / (FontSize - 1))
+                                    _subgroups(SubgroupIndex).StandardDeviation = Sqrt(_subgroups(SubgroupIndex).StandardDeviation / (ValueCount - 1))
                                     If SegmentIndex > 0 Then
-                                        Weights(SegmentIndex) += _subgroups(SubgroupIndex).StandardDeviation * _subgroups(SubgroupIndex).StandardDeviation * (FontSize - 1)
-                                        Errors(SegmentIndex) += FontSize - 1
+                                        Weights(SegmentIndex) += _subgroups(SubgroupIndex).StandardDeviation * _subgroups(SubgroupIndex).StandardDeviation * (ValueCount - 1)
+                                        Errors(SegmentIndex) += ValueCount - 1
                                     End If
-                                    MathHelper.UpdateRange(_subgroups(SubgroupIndex).StandardDeviation, Learning, Momentum)
+                                    MathHelper.UpdateRange(_subgroups(SubgroupIndex).StandardDeviation, SdMin, SdMax)
                                     If SegmentIndex > 0 Then
                                         Vector(SegmentIndex) += _subgroups(SubgroupIndex).StandardDeviation
                                     End If
@@ -521,31 +521,31 @@ Partial Friend NotInheritable Class ControlChartCalculator
                 Factor = 0.0R
                 If _chartParams.CalcRows.Method = 1 Or _chartParams.CalcRows.Method = 3 Then
                     If _chartParams.First > 1 Then
-                        Rotation = Cost
+                        PreviousXbar = Cost
                     Else
-                        Rotation = -1.7E+308
+                        PreviousXbar = -1.7E+308
                     End If
                 Else
-                    Rotation = -1.7E+308
+                    PreviousXbar = -1.7E+308
                 End If
                 For SubgroupIndex = 1 To _chartParams.obscount
                     If SubgroupIndex Mod 1000 = 0 Then
                         AppHelpers.Tick()
                         RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, StringTable2.GetText(268331) & SubgroupIndex)
                     End If
-                    Acceleration = _subgroups(SubgroupIndex).xbar
-                    If Rotation <> -1.7E+308 And Acceleration <> -1.7E+308 Then
+                    CurrentXbar = _subgroups(SubgroupIndex).xbar
+                    If PreviousXbar <> -1.7E+308 And CurrentXbar <> -1.7E+308 Then
                         Rank += 1
-                        _subgroups(SubgroupIndex).Range = Abs(Rotation - Acceleration)
-                        MathHelper.UpdateRange(_subgroups(SubgroupIndex).Range, Bias, MaxUpper)
+                        _subgroups(SubgroupIndex).Range = Abs(PreviousXbar - CurrentXbar)
+                        MathHelper.UpdateRange(_subgroups(SubgroupIndex).Range, RangePlotMin, RangePlotMax)
                         Factor += _subgroups(SubgroupIndex).Range
                     Else
                         _subgroups(SubgroupIndex).Range = -1.7E+308
                     End If
                     ' A missing point keeps the previous value, so the next moving range spans the
                     ' gap instead of restarting.
-                    If Acceleration <> -1.7E+308 Then
-                        Rotation = Acceleration
+                    If CurrentXbar <> -1.7E+308 Then
+                        PreviousXbar = CurrentXbar
                     End If
                 Next
                 AppHelpers.Tick()

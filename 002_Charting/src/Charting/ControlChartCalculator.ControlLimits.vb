@@ -61,7 +61,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
             If _subgroups(SubgroupIndex).Count > 0 And SegmentIndex > 0 Then  ' Allow for zero starting values
                 ' This is the standard error of the mean. For example, a sigma of 2 with 4
                 ' observations gives 2 / 2 = 1.
-                Spacing = SegmentSigmas(SegmentIndex, ColumnIndex) / Math.Sqrt(_subgroups(SubgroupIndex).Count)
+                StatisticSigma = SegmentSigmas(SegmentIndex, ColumnIndex) / Math.Sqrt(_subgroups(SubgroupIndex).Count)
                 ' FixedMeanInt picks the column of MeanTable: 0 uses column 1 and any other value
                 ' uses column 0.
                 If _chartParams.FixedMeanInt = 0 Then
@@ -70,16 +70,16 @@ Partial Friend NotInheritable Class ControlChartCalculator
                     _chartParams.Mean(SegmentIndex) = MeanTable(SegmentIndex, 0)
                 End If
                 If _chartParams.PrimaryFlag = 1 Then
-                    Dampening = _chartParams.PrimaryMult * Spacing
-                    _subgroups(SubgroupIndex).XPriLimits.Upper = _chartParams.Mean(SegmentIndex) + Dampening
-                    _subgroups(SubgroupIndex).XPriLimits.Lower = _chartParams.Mean(SegmentIndex) - Dampening
+                    LimitWidth = _chartParams.PrimaryMult * StatisticSigma
+                    _subgroups(SubgroupIndex).XPriLimits.Upper = _chartParams.Mean(SegmentIndex) + LimitWidth
+                    _subgroups(SubgroupIndex).XPriLimits.Lower = _chartParams.Mean(SegmentIndex) - LimitWidth
                     MathHelper.CompareWithUSLLSL(_subgroups(SubgroupIndex).XPriLimits.Upper, XLimitsMin, XLimitsMax)
                     MathHelper.CompareWithUSLLSL(_subgroups(SubgroupIndex).XPriLimits.Lower, XLimitsMin, XLimitsMax)
                 End If
                 If _chartParams.SecondaryFlag = 1 Then
-                    Dampening = _chartParams.SecondaryMult * Spacing
-                    _subgroups(SubgroupIndex).XSecLimits.Upper = _chartParams.Mean(SegmentIndex) + Dampening
-                    _subgroups(SubgroupIndex).XSecLimits.Lower = _chartParams.Mean(SegmentIndex) - Dampening
+                    LimitWidth = _chartParams.SecondaryMult * StatisticSigma
+                    _subgroups(SubgroupIndex).XSecLimits.Upper = _chartParams.Mean(SegmentIndex) + LimitWidth
+                    _subgroups(SubgroupIndex).XSecLimits.Lower = _chartParams.Mean(SegmentIndex) - LimitWidth
                     MathHelper.CompareWithUSLLSL(_subgroups(SubgroupIndex).XSecLimits.Upper, XLimitsMin, XLimitsMax)
                     MathHelper.CompareWithUSLLSL(_subgroups(SubgroupIndex).XSecLimits.Lower, XLimitsMin, XLimitsMax)
                 End If
@@ -95,7 +95,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
                     Else
                         ChiSquare = MathHelper2.d3(_subgroups(SubgroupIndex).Count, Residuals)
                     End If
-                    Spacing = ChiSquare * SegmentSigmas(SegmentIndex, ColumnIndex)
+                    StatisticSigma = ChiSquare * SegmentSigmas(SegmentIndex, ColumnIndex)
                 Else
                     ' The same shortcut applies here: the stored constant is used for full-size
                     ' subgroups, and the factor is computed only for smaller counts.
@@ -106,29 +106,29 @@ Partial Friend NotInheritable Class ControlChartCalculator
                         SecondaryCombinedSpread = MathHelper2.f1(_subgroups(SubgroupIndex).Count, CombinedSpread)
                     End If
                     _chartParams.Mean(SegmentIndex) = SecondaryCoefficients(SegmentIndex, ColumnIndex)
-                    Spacing = SecondaryCombinedSpread * SegmentSigmas(SegmentIndex, ColumnIndex)
+                    StatisticSigma = SecondaryCombinedSpread * SegmentSigmas(SegmentIndex, ColumnIndex)
                 End If
                 If _chartParams.PrimaryFlag = 1 Then
-                    Dampening = _chartParams.PrimaryMult * Spacing
-                    _subgroups(SubgroupIndex).Rprilimits.Upper = _chartParams.Mean(SegmentIndex) + Dampening
+                    LimitWidth = _chartParams.PrimaryMult * StatisticSigma
+                    _subgroups(SubgroupIndex).Rprilimits.Upper = _chartParams.Mean(SegmentIndex) + LimitWidth
                     ' A range or standard deviation cannot be negative, so the lower limit is
                     ' clamped at zero. For example, centre 2, multiplier 3 and spacing 1 give 2 -
                     ' 3 = -1, which is stored as 0.
-                    If _chartParams.Mean(SegmentIndex) - Dampening < 0 Then
+                    If _chartParams.Mean(SegmentIndex) - LimitWidth < 0 Then
                         _subgroups(SubgroupIndex).Rprilimits.Lower = 0
                     Else
-                        _subgroups(SubgroupIndex).Rprilimits.Lower = _chartParams.Mean(SegmentIndex) - Dampening
+                        _subgroups(SubgroupIndex).Rprilimits.Lower = _chartParams.Mean(SegmentIndex) - LimitWidth
                     End If
                     MathHelper.CompareWithUSLLSL(_subgroups(SubgroupIndex).Rprilimits.Upper, RLimitsMin, RLimitsMax)
                     MathHelper.CompareWithUSLLSL(_subgroups(SubgroupIndex).Rprilimits.Lower, RLimitsMin, RLimitsMax)
                 End If
                 If _chartParams.SecondaryFlag = 1 Then
-                    Dampening = _chartParams.SecondaryMult * Spacing
-                    _subgroups(SubgroupIndex).RSecLimits.Upper = _chartParams.Mean(SegmentIndex) + Dampening
-                    If _chartParams.Mean(SegmentIndex) - Dampening < 0 Then
+                    LimitWidth = _chartParams.SecondaryMult * StatisticSigma
+                    _subgroups(SubgroupIndex).RSecLimits.Upper = _chartParams.Mean(SegmentIndex) + LimitWidth
+                    If _chartParams.Mean(SegmentIndex) - LimitWidth < 0 Then
                         _subgroups(SubgroupIndex).RSecLimits.Lower = 0
                     Else
-                        _subgroups(SubgroupIndex).RSecLimits.Lower = _chartParams.Mean(SegmentIndex) - Dampening
+                        _subgroups(SubgroupIndex).RSecLimits.Lower = _chartParams.Mean(SegmentIndex) - LimitWidth
                     End If
                     MathHelper.CompareWithUSLLSL(_subgroups(SubgroupIndex).RSecLimits.Upper, RLimitsMin, RLimitsMax)
                     MathHelper.CompareWithUSLLSL(_subgroups(SubgroupIndex).RSecLimits.Lower, RLimitsMin, RLimitsMax)

@@ -19,8 +19,8 @@ Namespace Charting
                     Coefficient = Beta * SegmentSigmas(SegmentIndex, ColumnIndex)
                     SigmaCenter = MathHelper.ScaleValue(Kurtosis, Coefficient)
                     ' Holds the outer bounds as they stood before this row updates them.
-                    CarryLower = Bias
-                    CarryUpper = MaxUpper
+                    SpreadAxisMin = RangePlotMin
+                    SpreadAxisMax = RangePlotMax
                 Else '//// R chart
                     MaxY = PreviousCenter
                     MeanSquare = _chartParams.FirstMeanConstant
@@ -33,8 +33,8 @@ Namespace Charting
                     Kurtosis = MeanSquare * SegmentSigmas(SegmentIndex, ColumnIndex)
                     Coefficient = SecondarySigma * SegmentSigmas(SegmentIndex, ColumnIndex)
                     SigmaCenter = MathHelper.ScaleValue(Kurtosis, Coefficient)
-                    CarryLower = Constant
-                    CarryUpper = Exponent
+                    SpreadAxisMin = SdPlotMin
+                    SpreadAxisMax = SdPlotMax
                 End If
 
                 _chartParams.rcenter(SegmentIndex) = CenterLine
@@ -44,58 +44,58 @@ Namespace Charting
                     ' Primary limits use Kurtosis, not SigmaCenter. Example: centre 10,
                     ' PrimaryMult 3 and Kurtosis 0.5 give 8.5 to 11.5. When PrimaryMult is 0, this
                     ' row's limit arrays are left untouched.
-                    Spread = CenterLine + _chartParams.PrimaryMult * Kurtosis
+                    LimitUpper = CenterLine + _chartParams.PrimaryMult * Kurtosis
                     LowerLimit = CenterLine - _chartParams.PrimaryMult * Kurtosis
                     If _chartParams.RangeChart = 0 Then '//// Xbar chart
-                        ' MaxUpper and Bias (Exponent and Constant on the spread chart) are
+                        ' RangePlotMax and RangePlotMin (SdPlotMax and SdPlotMin on the spread chart) are
                         ' running extremes across all rows, so they must be seeded before the
                         ' loop.
-                        If MaxUpper < Spread Then
-                            MaxUpper = Spread
+                        If RangePlotMax < LimitUpper Then
+                            RangePlotMax = LimitUpper
                         End If
-                        If Bias > LowerLimit Then
-                            Bias = LowerLimit
+                        If RangePlotMin > LowerLimit Then
+                            RangePlotMin = LowerLimit
                         End If
                         _chartParams.rbarLow(SegmentIndex) = LowerLimit
-                        _chartParams.rbarUp(SegmentIndex) = Spread
+                        _chartParams.rbarUp(SegmentIndex) = LimitUpper
                         ' Only the active chart's limits are non-zero for a row, because the other
                         ' chart's pair is cleared.
                         _chartParams.sbarLow(SegmentIndex) = 0
                         _chartParams.sbarUp(SegmentIndex) = 0
                     Else '//// R chart
-                        If Exponent < Spread Then
-                            Exponent = Spread
+                        If SdPlotMax < LimitUpper Then
+                            SdPlotMax = LimitUpper
                         End If
-                        If Constant > LowerLimit Then
-                            Constant = LowerLimit
+                        If SdPlotMin > LowerLimit Then
+                            SdPlotMin = LowerLimit
                         End If
                         _chartParams.rbarLow(SegmentIndex) = 0
                         _chartParams.rbarUp(SegmentIndex) = 0
                         _chartParams.sbarLow(SegmentIndex) = LowerLimit
-                        _chartParams.sbarUp(SegmentIndex) = Spread
+                        _chartParams.sbarUp(SegmentIndex) = LimitUpper
                     End If
                 End If
                 '//// Computes secondary limits
                 AppHelpers.Tick()
                 If _chartParams.SecondaryFlag <> 0 Then
-                    ' Reuses Spread and LowerLimit, so this must run after the primary values are
+                    ' Reuses LimitUpper and LowerLimit, so this must run after the primary values are
                     ' stored. Secondary limits only widen the outer bounds and are never written
                     ' to the limit arrays.
-                    Spread = CenterLine + _chartParams.SecondaryMult * SigmaCenter
+                    LimitUpper = CenterLine + _chartParams.SecondaryMult * SigmaCenter
                     LowerLimit = CenterLine - _chartParams.SecondaryMult * SigmaCenter
                     If _chartParams.RangeChart = 0 Then '//// Xbar chart
-                        If MaxUpper < Spread Then
-                            MaxUpper = Spread
+                        If RangePlotMax < LimitUpper Then
+                            RangePlotMax = LimitUpper
                         End If
-                        If Bias > LowerLimit Then
-                            Bias = LowerLimit
+                        If RangePlotMin > LowerLimit Then
+                            RangePlotMin = LowerLimit
                         End If
                     Else '//// R chart
-                        If Exponent < Spread Then
-                            Exponent = Spread
+                        If SdPlotMax < LimitUpper Then
+                            SdPlotMax = LimitUpper
                         End If
-                        If Constant > LowerLimit Then
-                            Constant = LowerLimit
+                        If SdPlotMin > LowerLimit Then
+                            SdPlotMin = LowerLimit
                         End If
                     End If
                 End If

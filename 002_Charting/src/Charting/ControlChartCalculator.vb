@@ -34,7 +34,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
 	''' </summary>
 	Private LabelTexts() As String
 	Private SelectedIndex As Integer
-	Private FontSize As Integer
+	Private ValueCount As Integer
 	Private AxisLength As Double
 	Private TickLength As Double
 	Private GridSpacing As Double
@@ -54,8 +54,8 @@ Partial Friend NotInheritable Class ControlChartCalculator
 	Private Alpha As Double
 	Private Beta As Double
 	Private ChiSquare As Double
-	Private PValue As Double
-	Private Tolerance As Double
+	Private ValueMax As Double
+	Private ValueMin As Double
 	Private MaxIterations As Integer
 	Private Indices() As Integer
 	Private Weight As Double
@@ -91,7 +91,7 @@ Partial Friend NotInheritable Class ControlChartCalculator
 	Private SelectionStart As Integer
 	Private SelectionEnd As Integer
 	Private Stretch As Double
-	Private Rotation As Double
+	Private PreviousXbar As Double
 	Private RowFactors() As StatisticalTypes.FactorType
 	Private ColumnFactors() As StatisticalTypes.FactorType
 	Private FactorA() As StatisticalTypes.FactorType
@@ -195,15 +195,15 @@ Partial Friend NotInheritable Class ControlChartCalculator
 	Private Min As Double
 	Private Max As Double
 	Private Range As Double
-	Private Spread As Double
+	Private LimitUpper As Double
 	Private Sample As Integer
 	Private IsEnabled As Boolean
 	Private Masks() As Boolean
 	Private Rank As Integer
 	Private Cost As Double
 	Private Loss As Double
-	Private MaxUpper As Double
-	Private Bias As Double
+	Private RangePlotMax As Double
+	Private RangePlotMin As Double
 	Private Dimension As Integer
 	Private Coefficients() As Double
 	Private Covariance(,) As Double
@@ -222,20 +222,20 @@ Partial Friend NotInheritable Class ControlChartCalculator
 	Private Serial As Integer
 	Private Deviation As Double
 	Private Vector() As Double
-	Private Exponent As Double
-	Private Constant As Double
+	Private SdPlotMax As Double
+	Private SdPlotMin As Double
 	Private Jacobian(,) As Double
 	Private Damping As Double
 	Private Hessian(,) As Double
-	Private Momentum As Double
-	Private Learning As Double
+	Private SdMax As Double
+	Private SdMin As Double
 	Private SecondaryLower As Double
 	Private SecondaryUpper As Double
 	Private Line As Integer
 	Private Palette As Integer
 	Private Surface(,) As Double
 	Private Volume(,) As Double
-	Private Spacing As Double
+	Private StatisticSigma As Double
 	Private Plots() As ChartStructures.ScatterPlotType
 	Private PlotTitle As String
 	Private PlotMaker As PlotData.ScatPlotMakeType
@@ -258,12 +258,12 @@ Partial Friend NotInheritable Class ControlChartCalculator
 	Private Sharpness As Double
 	Private Smoothness As Double
 	Private Tick As Integer
-	Private Dampening As Double
+	Private LimitWidth As Double
 	Private Attenuation As Double
 	Private Resistance As Double
 	Private Sorted() As Integer
 	Private Velocity As Double
-	Private Acceleration As Double
+	Private CurrentXbar As Double
 	Private Frame As Integer
 	Private ActiveFactors() As StatisticalTypes.FactorType
 	Private VarInfo As ImportSettings.VarInfoType
@@ -271,13 +271,13 @@ Partial Friend NotInheritable Class ControlChartCalculator
 	Private Outputs() As ValueModule.ValueType
 	Private Keys() As String
 	Private Aliases() As String
-	Private Pivot As Double
+	Private CellValue As Double
 	Private Quantum As Double
 	Private Drag As Double
 	Private Transform(,) As Double
 	Private MeanTable(,) As Double
 	Private Reflection(,) As Double
-	Private Lift As Double
+	Private SubgroupMean As Double
 	Private MeanPlotMax As Double
 	Private MeanPlotMin As Double
 	Private Pass As Integer
@@ -287,8 +287,8 @@ Partial Friend NotInheritable Class ControlChartCalculator
 	Private Epoch As Integer
 	Private XLimitsMax As Double
 	Private XLimitsMin As Double
-	Private Density As Double
-	Private Humidity As Double
+	Private SubgroupMax As Double
+	Private SubgroupMin As Double
 	Private Arguments() As Object
 	Private Results() As Object
 	Private Spectrum() As Double
@@ -298,8 +298,8 @@ Partial Friend NotInheritable Class ControlChartCalculator
 	Private Formula As String
 	Private Volatility As Double
 	Private Parameters() As Object
-	Private CarryUpper As Double
-	Private CarryLower As Double
+	Private SpreadAxisMax As Double
+	Private SpreadAxisMin As Double
 	Private Phases() As Double
 	Private Magnitudes() As Double
 	Private Radius As Double
