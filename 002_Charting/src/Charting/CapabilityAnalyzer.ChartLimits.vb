@@ -16,13 +16,13 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 				_totalCount = MathHelper2.LookupSigmaFactor(_chartParams.mincount(_segmentIndex), _sigmaFactors)
 				_tickOffset = MathHelper2.LookupValueFactor(_chartParams.mincount(_segmentIndex), _valuesArray)
 				_labelOffset = MathHelper.ScaleValue(_cursorX, _tickOffset)
-				_plotBottom = _centerFactorTable(_segmentIndex, _chartType)
-				_axisLength = _d3Constant * _segmentSigmas(_segmentIndex, _chartType)
+				_chartCenter = _centerFactorTable(_segmentIndex, _chartType)
+				_spreadSigma = _d3Constant * _segmentSigmas(_segmentIndex, _chartType)
 				_dotRadius = _totalCount * _segmentSigmas(_segmentIndex, _chartType)
-				_pixelScale = MathHelper.ScaleValue(_axisLength, _dotRadius)
+				_combinedSpread = MathHelper.ScaleValue(_spreadSigma, _dotRadius)
 				' These copy the current plot extents before this segment's limits can widen them.
-				_scaleSum = _deltaValue
-				_varianceSum = _thresholdLow
+				_spreadAxisMin = _rangePlotMin
+				_spreadAxisMax = _rangePlotMax
 			Else
 				_yAxisMax = _plotLeft
 				_barWidth = _chartParams.FirstMeanConstant
@@ -30,59 +30,59 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 				_barHeight = MathHelper2.LookupScaledFactor(_chartParams.mincount(_segmentIndex), _plotRight)
 				_countCorrection = MathHelper.ScaleValue(_yAxisMax, _plotRight)
 				_f1Factor = MathHelper.ScaleValue(_barWidth, _barHeight)
-				_plotBottom = _covarianceMatrix(_segmentIndex, _chartType)
-				_axisLength = _barWidth * _segmentSigmas(_segmentIndex, _chartType)
+				_chartCenter = _covarianceMatrix(_segmentIndex, _chartType)
+				_spreadSigma = _barWidth * _segmentSigmas(_segmentIndex, _chartType)
 				_dotRadius = _barHeight * _segmentSigmas(_segmentIndex, _chartType)
-				_pixelScale = MathHelper.ScaleValue(_axisLength, _dotRadius)
-				_scaleSum = _residualMean
-				_varianceSum = _residualSum
+				_combinedSpread = MathHelper.ScaleValue(_spreadSigma, _dotRadius)
+				_spreadAxisMin = _sdPlotMin
+				_spreadAxisMax = _sdPlotMax
 			End If
 			' rcenter and rsigma are written for every segment, even when PrimaryMult is 0 and no
 			' limit lines are stored.
-			_chartParams.rcenter(_segmentIndex) = _plotBottom
-			_chartParams.rsigma(_segmentIndex) = _pixelScale
+			_chartParams.rcenter(_segmentIndex) = _chartCenter
+			_chartParams.rsigma(_segmentIndex) = _combinedSpread
 			
 			If _chartParams.PrimaryMult <> 0 Then
-				' Primary limits use _axisLength (factor times the segment spread), not
-				' _pixelScale. For example, a centre of 5, PrimaryMult 3 and _axisLength 1.2 give
+				' Primary limits use _spreadSigma (factor times the segment spread), not
+				' _combinedSpread. For example, a centre of 5, PrimaryMult 3 and _spreadSigma 1.2 give
 				' limits of 8.6 and 1.4.
-				_kurtosisValue = _plotBottom + _chartParams.PrimaryMult * _axisLength
-				_centerLine = _plotBottom - _chartParams.PrimaryMult * _axisLength
+				_limitUpper = _chartCenter + _chartParams.PrimaryMult * _spreadSigma
+				_limitLower = _chartCenter - _chartParams.PrimaryMult * _spreadSigma
 				
 				If _chartParams.RangeChart = 0 Then
 					' The extents only ever grow: the upper bound rises to the upper limit and the
 					' lower bound falls to the lower limit, so every segment's limits fit on the
 					' plot.
-					If _thresholdLow < _kurtosisValue Then _thresholdLow = _kurtosisValue
-					If _deltaValue > _centerLine Then _deltaValue = _centerLine
-					_chartParams.rbarLow(_segmentIndex) = _centerLine
-					_chartParams.rbarUp(_segmentIndex) = _kurtosisValue
+					If _rangePlotMax < _limitUpper Then _rangePlotMax = _limitUpper
+					If _rangePlotMin > _limitLower Then _rangePlotMin = _limitLower
+					_chartParams.rbarLow(_segmentIndex) = _limitLower
+					_chartParams.rbarUp(_segmentIndex) = _limitUpper
 					_chartParams.sbarLow(_segmentIndex) = 0
 					_chartParams.sbarUp(_segmentIndex) = 0
 				Else
-					If _residualSum < _kurtosisValue Then _residualSum = _kurtosisValue
-					If _residualMean > _centerLine Then _residualMean = _centerLine
+					If _sdPlotMax < _limitUpper Then _sdPlotMax = _limitUpper
+					If _sdPlotMin > _limitLower Then _sdPlotMin = _limitLower
 					_chartParams.rbarLow(_segmentIndex) = 0
 					_chartParams.rbarUp(_segmentIndex) = 0
-					_chartParams.sbarLow(_segmentIndex) = _centerLine
-					_chartParams.sbarUp(_segmentIndex) = _kurtosisValue
+					_chartParams.sbarLow(_segmentIndex) = _limitLower
+					_chartParams.sbarUp(_segmentIndex) = _limitUpper
 				End If
 			End If
 			
 			AppHelpers.Tick()
 			
-			' Secondary limits only widen the extents. They are scaled by _pixelScale and are not
+			' Secondary limits only widen the extents. They are scaled by _combinedSpread and are not
 			' stored in the chart parameters.
 			If _chartParams.SecondaryFlag Then
-				_kurtosisValue = _plotBottom + _chartParams.SecondaryMult * _pixelScale
-				_centerLine = _plotBottom - _chartParams.SecondaryMult * _pixelScale
+				_limitUpper = _chartCenter + _chartParams.SecondaryMult * _combinedSpread
+				_limitLower = _chartCenter - _chartParams.SecondaryMult * _combinedSpread
 				
 				If _chartParams.RangeChart = 0 Then
-					If _thresholdLow < _kurtosisValue Then _thresholdLow = _kurtosisValue
-					If _deltaValue > _centerLine Then _deltaValue = _centerLine
+					If _rangePlotMax < _limitUpper Then _rangePlotMax = _limitUpper
+					If _rangePlotMin > _limitLower Then _rangePlotMin = _limitLower
 				Else
-					If _residualSum < _kurtosisValue Then _residualSum = _kurtosisValue
-					If _residualMean > _centerLine Then _residualMean = _centerLine
+					If _sdPlotMax < _limitUpper Then _sdPlotMax = _limitUpper
+					If _sdPlotMin > _limitLower Then _sdPlotMin = _limitLower
 				End If
 			End If
 			
@@ -98,11 +98,11 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 		If _chartParams.showspecs = 1 Then
 			If _chartParams.UpperSpecFlag = -1 Then
 				
-				Call MathHelper.UpdateMinMax(_chartParams.UpperSpec, _rangeSpan, _modeValue)
+				Call MathHelper.UpdateMinMax(_chartParams.UpperSpec, _meanPlotMin, _meanPlotMax)
 			End If
 			If _chartParams.LowerSpecFlag Then
 				
-				Call MathHelper.UpdateMinMax(_chartParams.LowerSpec, _rangeSpan, _modeValue)
+				Call MathHelper.UpdateMinMax(_chartParams.LowerSpec, _meanPlotMin, _meanPlotMax)
 			End If
 		End If
 		
@@ -111,33 +111,33 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 		' segment's mincount. A smaller subgroup therefore widens the plot beyond its stored
 		' limits. For example, with a spread of 2, MaxCount 4 and mincount 1, XSigma is 1, but at
 		' multiplier 3 the extent reaches 6 from the centre, not 3.
-		_muValue = Math.Sqrt(_chartParams.MaxCount)
+		_sqrtMaxCount = Math.Sqrt(_chartParams.MaxCount)
 		For _segmentIndex = 1 To _segmentCount2
 			' A nonzero FixedMeanInt takes the centre from column 0 of _segmentCenters. Otherwise it
 			' comes from column 1.
 			If _chartParams.FixedMeanInt <> 0 Then
-				_plotBottom = _segmentCenters(_segmentIndex, 0)
+				_chartCenter = _segmentCenters(_segmentIndex, 0)
 			Else
-				_plotBottom = _segmentCenters(_segmentIndex, 1)
+				_chartCenter = _segmentCenters(_segmentIndex, 1)
 			End If
 			
-			_chartParams.XCenter(_segmentIndex) = _plotBottom
-			_chartParams.XSigma(_segmentIndex) = _segmentSigmas(_segmentIndex, _chartType) / _muValue
+			_chartParams.XCenter(_segmentIndex) = _chartCenter
+			_chartParams.XSigma(_segmentIndex) = _segmentSigmas(_segmentIndex, _chartType) / _sqrtMaxCount
 			If _chartParams.PrimaryMult <> 0 Then
-				_chartParams.xbarUp(_segmentIndex) = _plotBottom + _chartParams.PrimaryMult * _chartParams.XSigma(_segmentIndex)
-				_chartParams.xbarLow(_segmentIndex) = _plotBottom - _chartParams.PrimaryMult * _chartParams.XSigma(_segmentIndex)
+				_chartParams.xbarUp(_segmentIndex) = _chartCenter + _chartParams.PrimaryMult * _chartParams.XSigma(_segmentIndex)
+				_chartParams.xbarLow(_segmentIndex) = _chartCenter - _chartParams.PrimaryMult * _chartParams.XSigma(_segmentIndex)
 				
 				_limitHalfWidth = _chartParams.PrimaryMult * _segmentSigmas(_segmentIndex, _chartType) / Math.Sqrt(_chartParams.mincount(_segmentIndex))
-				If _modeValue < _plotBottom + _limitHalfWidth Then _modeValue = _plotBottom + _limitHalfWidth
-				If _rangeSpan > _plotBottom - _limitHalfWidth Then _rangeSpan = _plotBottom - _limitHalfWidth
+				If _meanPlotMax < _chartCenter + _limitHalfWidth Then _meanPlotMax = _chartCenter + _limitHalfWidth
+				If _meanPlotMin > _chartCenter - _limitHalfWidth Then _meanPlotMin = _chartCenter - _limitHalfWidth
 			End If
 			
 			If _chartParams.SecondaryFlag Then
-				_logValue = _plotBottom + _chartParams.SecondaryMult * _chartParams.XSigma(_segmentIndex)
-				_normValue = _plotBottom - _chartParams.SecondaryMult * _chartParams.XSigma(_segmentIndex)
+				_secondaryUpper = _chartCenter + _chartParams.SecondaryMult * _chartParams.XSigma(_segmentIndex)
+				_secondaryLower = _chartCenter - _chartParams.SecondaryMult * _chartParams.XSigma(_segmentIndex)
 				_limitHalfWidth = _chartParams.SecondaryMult * _segmentSigmas(_segmentIndex, _chartType) / Math.Sqrt(_chartParams.mincount(_segmentIndex))
-				If _modeValue < _plotBottom + _limitHalfWidth Then _modeValue = _plotBottom + _limitHalfWidth
-				If _rangeSpan > _plotBottom - _limitHalfWidth Then _rangeSpan = _plotBottom - _limitHalfWidth
+				If _meanPlotMax < _chartCenter + _limitHalfWidth Then _meanPlotMax = _chartCenter + _limitHalfWidth
+				If _meanPlotMin > _chartCenter - _limitHalfWidth Then _meanPlotMin = _chartCenter - _limitHalfWidth
 			End If
 			
 			Call ControlChartHelpers.ComputeRegressionLine(_segmentIndex, _chartParams.obscount, _chartParams.ChartType, _chartParams.RangeChart, _observations, _chartParams.axbar(_segmentIndex), _chartParams.BxBar(_segmentIndex), _panelForm)

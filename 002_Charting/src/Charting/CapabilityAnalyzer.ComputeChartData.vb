@@ -52,10 +52,10 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
         ' Minimum trackers start at +1.7E+308 and maximum trackers at −1.7E+308, so the first
         ' value replaces both. There are three pairs: subgroup range, subgroup mean and subgroup
         ' SD.
-        _deltaValue = 1.7E+308
-        _thresholdLow = -1.7E+308
-        _rangeSpan = _deltaValue
-        _modeValue = _thresholdLow
+        _rangePlotMin = 1.7E+308
+        _rangePlotMax = -1.7E+308
+        _meanPlotMin = _rangePlotMin
+        _meanPlotMax = _rangePlotMax
         _traceValue = 1.7E+308
         _determinant = -1.7E+308
 
@@ -66,8 +66,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
         Next
 
         _chartParams.MaxCount = 0
-        _alphaLevel = -1.7E+308
-        _betaLevel = 1.7E+308
+        _valueMax = -1.7E+308
+        _valueMin = 1.7E+308
 
         With _panelForm
             RichTextHelper.AppendNote(.RichTextBox_Notes, _captions(34))
@@ -138,13 +138,13 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                     ReDim Preserve _observations(_obsIndex).RawData(_chartParams.NumVars)
                     For _colorIndex = 1 To _chartParams.NumVars
                         If Not _flagArray(_colorIndex) Then
-                            _minimumValue = CDbl(_rawValues(_colorIndex))
-                            _residualSeries(_colorIndex) = _minimumValue
-                            MathHelper.UpdateMinMax(_minimumValue, _betaLevel, _alphaLevel)
-                            MathHelper.UpdateMinMax(_minimumValue, _subgroupMin, _subgroupMax)
+                            _rawValue = CDbl(_rawValues(_colorIndex))
+                            _residualSeries(_colorIndex) = _rawValue
+                            MathHelper.UpdateMinMax(_rawValue, _valueMin, _valueMax)
+                            MathHelper.UpdateMinMax(_rawValue, _subgroupMin, _subgroupMax)
                             _medianValue += _residualSeries(_colorIndex)
                             _rowCount = _rowCount + 1
-                            _observations(_obsIndex).RawData(_rowCount) = _minimumValue
+                            _observations(_obsIndex).RawData(_rowCount) = _rawValue
                         End If
                     Next
                     _observations(_obsIndex).NumRawData = _rowCount
@@ -182,8 +182,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                         _observations(_obsIndex).ErLimits.Upper = -1.7E+308
                         _observations(_obsIndex).ErLimits.Lower = -1.7E+308
                     End If
-                    MathHelper.UpdateMinMax(_observations(_obsIndex).Range, _deltaValue, _thresholdLow)
-                    MathHelper.UpdateMinMax(_observations(_obsIndex).xbar, _rangeSpan, _modeValue)
+                    MathHelper.UpdateMinMax(_observations(_obsIndex).Range, _rangePlotMin, _rangePlotMax)
+                    MathHelper.UpdateMinMax(_observations(_obsIndex).xbar, _meanPlotMin, _meanPlotMax)
 
                     If _rowCount > 0 And _segmentIndex > 0 Then
                         If _rowCount < _chartParams.mincount(_segmentIndex) Then _chartParams.mincount(_segmentIndex) = _rowCount
@@ -298,13 +298,13 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                                 If Not _valueItems(_colorIndex).IsMissing Then
                                     ' VarNo maps measurement k to its column in _rawValues, while
                                     ' the label columns index _rawValues directly.
-                                    _minimumValue = CDbl(_rawValues(_valueItems(_colorIndex).VarNo))
-                                    _residualSeries(_colorIndex) = _minimumValue
-                                    MathHelper.UpdateMinMax(_minimumValue, _betaLevel, _alphaLevel)
-                                    MathHelper.UpdateMinMax(_minimumValue, _subgroupMin, _subgroupMax)
+                                    _rawValue = CDbl(_rawValues(_valueItems(_colorIndex).VarNo))
+                                    _residualSeries(_colorIndex) = _rawValue
+                                    MathHelper.UpdateMinMax(_rawValue, _valueMin, _valueMax)
+                                    MathHelper.UpdateMinMax(_rawValue, _subgroupMin, _subgroupMax)
                                     _medianValue += _residualSeries(_colorIndex)
                                     _rowCount = _rowCount + 1
-                                    _observations(_obsIndex).RawData(_rowCount) = _minimumValue
+                                    _observations(_obsIndex).RawData(_rowCount) = _rawValue
                                 End If
                             Next
                             _observations(_obsIndex).NumRawData = _rowCount
@@ -334,8 +334,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                                 _observations(_obsIndex).ErLimits.Upper = -1.7E+308
                                 _observations(_obsIndex).ErLimits.Lower = -1.7E+308
                             End If
-                            MathHelper.UpdateMinMax(_observations(_obsIndex).Range, _deltaValue, _thresholdLow)
-                            MathHelper.UpdateMinMax(_observations(_obsIndex).xbar, _rangeSpan, _modeValue)
+                            MathHelper.UpdateMinMax(_observations(_obsIndex).Range, _rangePlotMin, _rangePlotMax)
+                            MathHelper.UpdateMinMax(_observations(_obsIndex).xbar, _meanPlotMin, _meanPlotMax)
                             If _rowCount > 0 And _segmentIndex > 0 Then
                                 If _rowCount < _chartParams.mincount(_segmentIndex) Then _chartParams.mincount(_segmentIndex) = _rowCount
                             End If
@@ -451,7 +451,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                     If _offsetValue <> -1.7E+308 And _currentXbar <> -1.7E+308 Then
                         _sequenceNumber += 1
                         _observations(_obsIndex).Range = Math.Abs(_offsetValue - _currentXbar)
-                        MathHelper.UpdateMinMax(_observations(_obsIndex).Range, _deltaValue, _thresholdLow)
+                        MathHelper.UpdateMinMax(_observations(_obsIndex).Range, _rangePlotMin, _rangePlotMax)
                         _yieldValue = _yieldValue + _observations(_obsIndex).Range
                     Else
                         _observations(_obsIndex).Range = -1.7E+308

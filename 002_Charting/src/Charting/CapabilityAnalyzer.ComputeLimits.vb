@@ -37,10 +37,10 @@ Namespace Charting
                 _ssTotalSum = 0.0#
                 ' Limits on subgroup means use sigma divided by the square root of the subgroup
                 ' size, e.g. mean 10, _epsilonValue 3, sigma 2, MaxCount 4 gives 7 to 13.
-                _muValue = Math.Sqrt(_chartParams.MaxCount)
+                _sqrtMaxCount = Math.Sqrt(_chartParams.MaxCount)
                 ' _upperTrimLimit holds the upper limit for xbar here, _lowerLimit the lower one.
-                _upperTrimLimit = _trimmedCenters(_segmentIndex, 1) + _epsilonValue * _trimmedSigmas(_segmentIndex, _chartType) / _muValue
-                _lowerLimit = _trimmedCenters(_segmentIndex, 1) - _epsilonValue * _trimmedSigmas(_segmentIndex, _chartType) / _muValue
+                _upperTrimLimit = _trimmedCenters(_segmentIndex, 1) + _epsilonValue * _trimmedSigmas(_segmentIndex, _chartType) / _sqrtMaxCount
+                _lowerLimit = _trimmedCenters(_segmentIndex, 1) - _epsilonValue * _trimmedSigmas(_segmentIndex, _chartType) / _sqrtMaxCount
 
                 _codeIndex = 0
                 _meanXbar = 0.0#
@@ -193,11 +193,11 @@ Namespace Charting
                             ' Fills _rawValues from the observation's row; the first variable in
                             ' _valueItems is taken as the measurement.
                             Call ExportHelpers.ApplyRowValues(_observations(_obsIndex).Row, _chartParams.NumVars, _valueItems, _rawValues, _pageWidth)
-                            _minimumValue = CDbl(_rawValues(_valueItems(1).VarNo))
-                            If _minimumValue >= _lowerLimit And _minimumValue <= _upperTrimLimit Then
+                            _rawValue = CDbl(_rawValues(_valueItems(1).VarNo))
+                            If _rawValue >= _lowerLimit And _rawValue <= _upperTrimLimit Then
                                 _segmentSizes(_segmentIndex) = _segmentSizes(_segmentIndex) + 1.0#
-                                _segmentMeans(_segmentIndex) = _segmentMeans(_segmentIndex) + _minimumValue
-                                _segmentSumSquares(_segmentIndex) = _segmentSumSquares(_segmentIndex) + _minimumValue * _minimumValue
+                                _segmentMeans(_segmentIndex) = _segmentMeans(_segmentIndex) + _rawValue
+                                _segmentSumSquares(_segmentIndex) = _segmentSumSquares(_segmentIndex) + _rawValue * _rawValue
                             End If
 
                         End If
@@ -209,17 +209,17 @@ Namespace Charting
                         _segmentMeans(_segmentIndex) = _segmentMeans(_segmentIndex) / _segmentSizes(_segmentIndex)
                         ' Sample variance from running sums, e.g. values 2, 4, 6: sum of squares
                         ' 56, mean 4, (56 - 16 * 3) / 2 = 4, so the standard deviation is 2.
-                        _pixelOffset = (_segmentSumSquares(_segmentIndex) - _segmentMeans(_segmentIndex) * _segmentMeans(_segmentIndex) * _segmentSizes(_segmentIndex)) / (_segmentSizes(_segmentIndex) - 1.0#)
-                        _pixelOffset = Math.Sqrt(_pixelOffset)  'standard deviation
+                        _sampleSd = (_segmentSumSquares(_segmentIndex) - _segmentMeans(_segmentIndex) * _segmentMeans(_segmentIndex) * _segmentSizes(_segmentIndex)) / (_segmentSizes(_segmentIndex) - 1.0#)
+                        _sampleSd = Math.Sqrt(_sampleSd)  'standard deviation
                         ' Dividing by c4(n) removes the small-sample bias of the sample standard
                         ' deviation; the uncorrected value is kept in _inverseMatrix.
                         _biasCorrection = MathHelper2.C4Factor(_segmentSizes(_segmentIndex)) 'Find c4(n)
-                        _trimSigma = _pixelOffset / _biasCorrection
+                        _trimSigma = _sampleSd / _biasCorrection
                         _trimCenter = _segmentMeans(_segmentIndex)
 
                         _trimmedCenters(_segmentIndex, 1) = _trimCenter
                         _trimmedSigmas(_segmentIndex, 1) = _trimSigma
-                        _inverseMatrix(_segmentIndex, 1) = _pixelOffset
+                        _inverseMatrix(_segmentIndex, 1) = _sampleSd
                     Else
                         _trimmedCenters(_segmentIndex, 1) = 0.0#
                         _trimmedSigmas(_segmentIndex, 1) = 0.0#

@@ -15,7 +15,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _plotRight As Double
     Dim _countCorrection As Double
     Dim _pointIndex As Integer
-    Dim _plotBottom As Double
+    Dim _chartCenter As Double
     Dim _labelCount As Integer
     Dim _lowerQuantile As Double
     Dim _lineWidth As Double
@@ -54,8 +54,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _d3Constant As Double
     Dim _totalCount As Double
     Dim _d3Factor As Double
-    Dim _alphaLevel As Double
-    Dim _betaLevel As Double
+    Dim _valueMax As Double
+    Dim _valueMin As Double
     Dim _decimalDigits As Integer
     Dim _lastIndex As Integer
     Dim _indexMap() As Integer
@@ -66,8 +66,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _f1Factor As Double
     Dim _barWidth As Double
     Dim _barHeight As Double
-    Dim _pixelScale As Double
-    Dim _axisLength As Double
+    Dim _combinedSpread As Double
+    Dim _spreadSigma As Double
     Dim _dotRadius As Double
     Dim _sampleSize As Integer
     Dim _errorMessage As String
@@ -193,16 +193,12 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _columnOrder() As Integer
     Dim _meanXbar As Double
     Dim _sigmaLower As Double
-    ''' <summary>
-    ''' This scalar is a separate field from the two-dimensional _segmentSigmas array. Assigning to
-    ''' one never updates the other.
-    ''' </summary>
-    Dim _centerLine As Double
+    Dim _limitLower As Double
     Dim _sampleCounts() As Integer
     Dim _meanShift As Double
     Dim _varianceValue As Double
     Dim _skewValue As Double
-    Dim _kurtosisValue As Double
+    Dim _limitUpper As Double
     Dim _chartParams As ChartDataModule.QCXbarParmsType
     Dim _controlLimitCount As Integer
     ''' <summary>
@@ -217,8 +213,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _flagArray() As Boolean
     Dim _sequenceNumber As Integer
     Dim _thresholdHigh As Double
-    Dim _thresholdLow As Double
-    Dim _deltaValue As Double
+    Dim _rangePlotMax As Double
+    Dim _rangePlotMin As Double
     Dim _shiftCount As Integer
     Dim _offsetArray() As Double
     ''' <summary>
@@ -233,7 +229,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _histogramCount As Integer
     Dim _epsilonValue As Double
     Dim _bucketCount As Integer
-    Dim _muValue As Double
+    Dim _sqrtMaxCount As Double
     Dim _currentRow As Integer
     Dim _currentLabel As String
     Dim _chartRangeLabel As String
@@ -249,15 +245,15 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _tolerance As Double
     Dim _toleranceArray() As Double
     Dim _covarianceMatrix(,) As Double
-    Dim _residualSum As Double
-    Dim _residualMean As Double
+    Dim _sdPlotMax As Double
+    Dim _sdPlotMin As Double
     Dim _correlationMatrix(,) As Double
     Dim _pivotValue As Double
     Dim _inverseMatrix(,) As Double
     Dim _determinant As Double
     Dim _traceValue As Double
-    Dim _normValue As Double
-    Dim _logValue As Double
+    Dim _secondaryLower As Double
+    Dim _secondaryUpper As Double
     ''' <summary>
     ''' This is a separate counter from _rulerCount2. Code that relies on one must not assume the
     ''' other holds the same count.
@@ -287,7 +283,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _ssCountSum As Double
     Dim _ssTotalSum As Double
     Dim _chartType As Integer
-    Dim _pixelOffset As Double
+    Dim _sampleSd As Double
     ''' <summary>
     ''' Integer cells default to zero once the array is allocated. A zero entry therefore cannot be
     ''' told apart from an unset entry without a separate count such as _cellIndexCount.
@@ -316,12 +312,12 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _valueItemsAlt() As ValueModule.ValueType
     Dim _axisLabels() As String
     Dim _segmentNames() As String
-    Dim _minimumValue As Double
+    Dim _rawValue As Double
     Dim _binBoundary As Double
     Dim _binUpperBoundary As Double
     Dim _medianValue As Double
-    Dim _modeValue As Double
-    Dim _rangeSpan As Double
+    Dim _meanPlotMax As Double
+    Dim _meanPlotMin As Double
     Dim _initialMeans(,) As Double
     Dim _segmentCenters(,) As Double
     Dim _trimmedCenters(,) As Double
@@ -341,8 +337,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _exportPath As String
     Dim _baselineValue As Double
     Dim _extraCells() As Object
-    Dim _varianceSum As Double
-    Dim _scaleSum As Double
+    Dim _spreadAxisMax As Double
+    Dim _spreadAxisMin As Double
     Dim _weightSeries() As Double
     Dim _expectedArray() As Double
     Dim _observedValue As Double
