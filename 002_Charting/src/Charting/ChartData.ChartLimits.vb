@@ -29,8 +29,8 @@ Partial Friend NotInheritable Class ChartData
                 _sampleMedian = _lowerBound * _crossTabulation(_chartIndex2, _chartType)
                 _ppkValue = MathHelper.ScaleValue(_ppValue, _sampleMedian)
 
-                _epsilonValue = _rangePlotMin
-                _deltaValue = _rangePlotMax
+                _spreadAxisMin = _rangePlotMin
+                _spreadAxisMax = _rangePlotMax
             Else
 
                 _previousCenter = _lastCenter
@@ -44,8 +44,8 @@ Partial Friend NotInheritable Class ChartData
                 _sampleMedian = _cpValue * _crossTabulation(_chartIndex2, _chartType)
                 _ppkValue = MathHelper.ScaleValue(_ppValue, _sampleMedian)
 
-                _epsilonValue = _cpkUpper
-                _deltaValue = _cpkLower
+                _spreadAxisMin = _sdPlotMin
+                _spreadAxisMax = _sdPlotMax
             End If
 
             _parameters.rcenter(_chartIndex2) = _center
@@ -57,31 +57,31 @@ Partial Friend NotInheritable Class ChartData
 
             If _parameters.PrimaryMult <> 0.0 Then
 
-                _rawMax = _center + _parameters.PrimaryMult * _ppValue
-                _biasValue = _center - _parameters.PrimaryMult * _ppValue
+                _limitUpper = _center + _parameters.PrimaryMult * _ppValue
+                _limitLower = _center - _parameters.PrimaryMult * _ppValue
 
                 ' Only one limit pair per segment is non-zero: the rbar pair when RangeChart is 0,
                 ' the sbar pair otherwise.
                 If _parameters.RangeChart = 0 Then
                     ' Extents only ever widen across segments and are not reset in this method, so
                     ' they must be seeded before the loop.
-                    If _rangePlotMax < _rawMax Then _rangePlotMax = _rawMax
-                    If _rangePlotMin > _biasValue Then _rangePlotMin = _biasValue
+                    If _rangePlotMax < _limitUpper Then _rangePlotMax = _limitUpper
+                    If _rangePlotMin > _limitLower Then _rangePlotMin = _limitLower
 
-                    _parameters.rbarLow(_chartIndex2) = _biasValue
-                    _parameters.rbarUp(_chartIndex2) = _rawMax
+                    _parameters.rbarLow(_chartIndex2) = _limitLower
+                    _parameters.rbarUp(_chartIndex2) = _limitUpper
                     _parameters.sbarLow(_chartIndex2) = 0.0
                     _parameters.sbarUp(_chartIndex2) = 0.0
                 Else
-                    ' In this branch _cpkLower keeps the running maximum and _cpkUpper the running
-                    ' minimum, and each pass copies them into _epsilonValue and _deltaValue.
-                    If _cpkLower < _rawMax Then _cpkLower = _rawMax
-                    If _cpkUpper > _biasValue Then _cpkUpper = _biasValue
+                    ' In this branch _sdPlotMax keeps the running maximum and _sdPlotMin the running
+                    ' minimum, and each pass copies them into _spreadAxisMin and _spreadAxisMax.
+                    If _sdPlotMax < _limitUpper Then _sdPlotMax = _limitUpper
+                    If _sdPlotMin > _limitLower Then _sdPlotMin = _limitLower
 
                     _parameters.rbarLow(_chartIndex2) = 0.0
                     _parameters.rbarUp(_chartIndex2) = 0.0
-                    _parameters.sbarLow(_chartIndex2) = _biasValue
-                    _parameters.sbarUp(_chartIndex2) = _rawMax
+                    _parameters.sbarLow(_chartIndex2) = _limitLower
+                    _parameters.sbarUp(_chartIndex2) = _limitUpper
                 End If
             End If
 
@@ -95,14 +95,14 @@ Partial Friend NotInheritable Class ChartData
                 ' Secondary limits are spread by _ppkValue, the value stored as rsigma, whereas
                 ' the primary ones use _ppValue. They only widen the extents and are not stored
                 ' per segment.
-                _rawMax = _center + _parameters.SecondaryMult * _ppkValue
-                _biasValue = _center - _parameters.SecondaryMult * _ppkValue
+                _limitUpper = _center + _parameters.SecondaryMult * _ppkValue
+                _limitLower = _center - _parameters.SecondaryMult * _ppkValue
                 If _parameters.RangeChart = 0 Then
-                    If _rangePlotMax < _rawMax Then _rangePlotMax = _rawMax
-                    If _rangePlotMin > _biasValue Then _rangePlotMin = _biasValue
+                    If _rangePlotMax < _limitUpper Then _rangePlotMax = _limitUpper
+                    If _rangePlotMin > _limitLower Then _rangePlotMin = _limitLower
                 Else
-                    If _cpkLower < _rawMax Then _cpkLower = _rawMax
-                    If _cpkUpper > _biasValue Then _cpkUpper = _biasValue
+                    If _sdPlotMax < _limitUpper Then _sdPlotMax = _limitUpper
+                    If _sdPlotMin > _limitLower Then _sdPlotMin = _limitLower
                 End If
             End If
 
@@ -162,20 +162,20 @@ Partial Friend NotInheritable Class ChartData
                 ' by MaxCount, so small segments push the plot past their limits. For example,
                 ' sigma 2, multiplier 3, MaxCount 4 and mincount 1 give stored limits of ±3 but
                 ' extents of ±6.
-                _midpoint = _parameters.PrimaryMult * _crossTabulation(_chartIndex2, _chartType) / Sqrt(_parameters.mincount(_chartIndex2))
-                If _meanPlotMax < _center + _midpoint Then _meanPlotMax = _center + _midpoint
-                If _meanPlotMin > _center - _midpoint Then _meanPlotMin = _center - _midpoint
+                _axisLimitWidth = _parameters.PrimaryMult * _crossTabulation(_chartIndex2, _chartType) / Sqrt(_parameters.mincount(_chartIndex2))
+                If _meanPlotMax < _center + _axisLimitWidth Then _meanPlotMax = _center + _axisLimitWidth
+                If _meanPlotMin > _center - _axisLimitWidth Then _meanPlotMin = _center - _axisLimitWidth
             End If
             '
             '   Second set of limits
             '
             If _parameters.SecondaryFlag <> 0 Then
-                _intercept = _center + _parameters.SecondaryMult * _parameters.XSigma(_chartIndex2)
-                _lowerSecondary = _center - _parameters.SecondaryMult * _parameters.XSigma(_chartIndex2)
-                _midpoint = _parameters.SecondaryMult * _crossTabulation(_chartIndex2, _chartType) / Sqrt(_parameters.mincount(_chartIndex2))
+                _secondaryUpper = _center + _parameters.SecondaryMult * _parameters.XSigma(_chartIndex2)
+                _secondaryLower = _center - _parameters.SecondaryMult * _parameters.XSigma(_chartIndex2)
+                _axisLimitWidth = _parameters.SecondaryMult * _crossTabulation(_chartIndex2, _chartType) / Sqrt(_parameters.mincount(_chartIndex2))
 
-                If _meanPlotMax < _center + _midpoint Then _meanPlotMax = _center + _midpoint
-                If _meanPlotMin > _center - _midpoint Then _meanPlotMin = _center - _midpoint
+                If _meanPlotMax < _center + _axisLimitWidth Then _meanPlotMax = _center + _axisLimitWidth
+                If _meanPlotMin > _center - _axisLimitWidth Then _meanPlotMin = _center - _axisLimitWidth
             End If
 
             ' 

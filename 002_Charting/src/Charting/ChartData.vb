@@ -214,12 +214,12 @@ Partial Friend NotInheritable Class ChartData
     Dim _countsPerGroup() As Integer
     Dim _zeroOffset As Double
     Dim _gainRatio As Double
-    Dim _biasValue As Double
+    Dim _limitLower As Double
     Dim _orderedIds() As Integer
     Dim _rawMean As Double
     Dim _rawSigma As Double
     Dim _rawMin As Double
-    Dim _rawMax As Double
+    Dim _limitUpper As Double
     Dim _parameters As ChartDataModule.QCXbarParmsType
     Dim _maxSubgroupCount As Integer
     Dim _firstRow As Boolean
@@ -261,15 +261,15 @@ Partial Friend NotInheritable Class ChartData
     Dim _yMaxValue As Double
     Dim _stdDevs() As Double
     Dim _altCenterMatrix(,) As Double
-    Dim _cpkLower As Double
-    Dim _cpkUpper As Double
+    Dim _sdPlotMax As Double
+    Dim _sdPlotMin As Double
     Dim _correlationMatrix(,) As Double
     Dim _tickWidth As Double
     Dim _residualMatrix(,) As Double
     Dim _sdMax As Double
     Dim _sdMin As Double
-    Dim _lowerSecondary As Double
-    Dim _intercept As Double
+    Dim _secondaryLower As Double
+    Dim _secondaryUpper As Double
     Dim _pointSize As Integer
     Dim _sectionList() As PlotData.SectionListType
     Dim _chartIndex2 As Integer
@@ -327,7 +327,7 @@ Partial Friend NotInheritable Class ChartData
     Dim _transformMatrix(,) As Double
     Dim _dimensionCount As Integer
     Dim _sampleWeights() As Double
-    Dim _midpoint As Double
+    Dim _axisLimitWidth As Double
     Dim _metaValues() As Object
     Dim _fieldCount As Integer
     Dim _xLimitsMax As Double
@@ -342,8 +342,8 @@ Partial Friend NotInheritable Class ChartData
     Dim _outputPath As String
     Dim _pValue As Double
     Dim _tagValues() As Object
-    Dim _deltaValue As Double
-    Dim _epsilonValue As Double
+    Dim _spreadAxisMax As Double
+    Dim _spreadAxisMin As Double
     Dim _initialGuess() As Double
     Dim _finalEstimates() As Double
     Dim _logLikelihood As Double
