@@ -20,7 +20,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 
 			If _chartParams.showCusum = 1 And _chartParams.XSigma(_segmentIndex) > 0 Then
 				RichTextHelper.AppendNote(_panelForm.RichTextBox_Notes, _captions(120))
-				_arcAngle = 0
+				_upperCusum = 0
 				_lowerCusum = 0
 
 				' First find which subgroups are in the selected segment.
@@ -47,37 +47,37 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 								' The head start of H/2 (for example 2.5 when H is 5) is applied
 								' only at the first observation.
 								If _chartParams.CuSumStart <> 0 Then
-									_arcAngle = _chartParams.CusumH / 2
+									_upperCusum = _chartParams.CusumH / 2
 									_lowerCusum = _chartParams.CusumH / 2
 								End If
 							End If
 
 							' The division is guarded by the XSigma > 0 test above. For example,
 							' xbar 10.6, center 10 and sigma 0.2 give 3.
-							_pValue = (_observations(_obsIndex).xbar - _chartParams.XCenter(_segmentIndex)) / _chartParams.XSigma(_segmentIndex)
+							_zValue = (_observations(_obsIndex).xbar - _chartParams.XCenter(_segmentIndex)) / _chartParams.XSigma(_segmentIndex)
 
-							_arcAngle = MathHelper.ScaleValue(0, (_pValue - _chartParams.CuSumK + _arcAngle))
-							_lowerCusum = MathHelper.ScaleValue(0, (-_pValue - _chartParams.CuSumK + _lowerCusum))
+							_upperCusum = MathHelper.ScaleValue(0, (_zValue - _chartParams.CuSumK + _upperCusum))
+							_lowerCusum = MathHelper.ScaleValue(0, (-_zValue - _chartParams.CuSumK + _lowerCusum))
 
 
-							_observations(_obsIndex).Cusum.Upper = _arcAngle
+							_observations(_obsIndex).Cusum.Upper = _upperCusum
 							' The lower sum is kept positive while accumulating and stored
 							' negated.
 							_observations(_obsIndex).Cusum.Lower = (-_lowerCusum)
 
 
 							' Collect the maximum cusum values.
-							MathHelper.UpdateMinMax(_arcAngle, _negativeCusumHLimit, _cusumHLimit)
+							MathHelper.UpdateMinMax(_upperCusum, _negativeCusumHLimit, _cusumHLimit)
 							MathHelper.UpdateMinMax((-_lowerCusum), _negativeCusumHLimit, _cusumHLimit)
 
 
 							' Past H, CuSumRestart 0 resets the sum to zero and 1 resets it to
 							' H/2. Any other value lets it keep accumulating.
-							If (_arcAngle > _chartParams.CusumH) Then
+							If (_upperCusum > _chartParams.CusumH) Then
 								If (_chartParams.CuSumRestart = 0) Then
-									_arcAngle = 0
+									_upperCusum = 0
 								ElseIf (_chartParams.CuSumRestart = 1) Then
-									_arcAngle = _chartParams.CusumH / 2
+									_upperCusum = _chartParams.CusumH / 2
 								End If
 							End If
 
@@ -149,9 +149,9 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 		If (_chartParams.PrimaryFlag + _chartParams.SecondaryFlag = 0) Then Exit Sub
 
 		' Each pair is seeded with opposite extremes, so the first real limit replaces them.
-		' _beta1 and _gammaValue start at the largest value.
-		_beta0 = -1.7E+308
-		_beta1 = -_beta0
+		' _limitsMin and _gammaValue start at the largest value.
+		_limitsMax = -1.7E+308
+		_limitsMin = -_limitsMax
 		_maxRangeLimit = -1.7E+308
 		_gammaValue = -_maxRangeLimit
 
@@ -167,15 +167,15 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 			If (_observations(_obsIndex).Count > 0) And (_segmentIndex > 0) Then
 				' For example, 0.4 / Sqrt(4) = 0.2, and a multiplier of 3 then gives limits of
 				' Mean ± 0.6.
-				_sigmaEstimate = _centerLine2(_segmentIndex, _chartType) / System.Math.Sqrt(_observations(_obsIndex).Count)
+				_sigmaEstimate = _segmentSigmas(_segmentIndex, _chartType) / System.Math.Sqrt(_observations(_obsIndex).Count)
 
 
 				If (_chartParams.FixedMeanInt = 0) Then
 					' Mean(segment) is reused as scratch. It is overwritten below with the range
 					' or deviation center, which is what it holds after the loop.
-					_chartParams.Mean(_segmentIndex) = _lowerLimits(_segmentIndex, 1)
+					_chartParams.Mean(_segmentIndex) = _segmentCenters(_segmentIndex, 1)
 				Else
-					_chartParams.Mean(_segmentIndex) = _lowerLimits(_segmentIndex, 0)
+					_chartParams.Mean(_segmentIndex) = _segmentCenters(_segmentIndex, 0)
 				End If
 
 				If (_chartParams.PrimaryFlag = 1) Then
@@ -185,11 +185,11 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 					_observations(_obsIndex).XPriLimits.Upper = _chartParams.Mean(_segmentIndex) + _limitWidth
 					_observations(_obsIndex).XPriLimits.Lower = _chartParams.Mean(_segmentIndex) - _limitWidth
 
-					MathHelper.UpdateMinMax(_observations(_obsIndex).XPriLimits.Upper, _beta1, _
-								_beta0)
+					MathHelper.UpdateMinMax(_observations(_obsIndex).XPriLimits.Upper, _limitsMin, _
+								_limitsMax)
 
-					MathHelper.UpdateMinMax(_observations(_obsIndex).XPriLimits.Lower, _beta1, _
-								_beta0)
+					MathHelper.UpdateMinMax(_observations(_obsIndex).XPriLimits.Lower, _limitsMin, _
+								_limitsMax)
 				End If
 
 				If (_chartParams.SecondaryFlag = 1) Then
@@ -199,12 +199,12 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 					_observations(_obsIndex).XSecLimits.Upper = _chartParams.Mean(_segmentIndex) + _limitWidth
 					_observations(_obsIndex).XSecLimits.Lower = _chartParams.Mean(_segmentIndex) - _limitWidth
 
-					MathHelper.UpdateMinMax(_observations(_obsIndex).XSecLimits.Upper, _beta1, _
-								_beta0)
+					MathHelper.UpdateMinMax(_observations(_obsIndex).XSecLimits.Upper, _limitsMin, _
+								_limitsMax)
 
 
-					MathHelper.UpdateMinMax(_observations(_obsIndex).XSecLimits.Lower, _beta1, _
-								_beta0)
+					MathHelper.UpdateMinMax(_observations(_obsIndex).XSecLimits.Lower, _limitsMin, _
+								_limitsMax)
 				End If
 
 
@@ -219,7 +219,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 						_d3Factor = MathHelper2.ComputeD3(_observations(_obsIndex).Count, _sigmaFactors)
 					End If
 
-					_sigmaEstimate = _d3Factor * _centerLine2(_segmentIndex, _chartType)
+					_sigmaEstimate = _d3Factor * _segmentSigmas(_segmentIndex, _chartType)
 
 				Else
 
@@ -232,7 +232,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 					End If
 
 					_chartParams.Mean(_segmentIndex) = _covarianceMatrix(_segmentIndex, _chartType)
-					_sigmaEstimate = _f1Factor * _centerLine2(_segmentIndex, _chartType)
+					_sigmaEstimate = _f1Factor * _segmentSigmas(_segmentIndex, _chartType)
 				End If
 				If (_chartParams.PrimaryFlag = 1) Then
 					_limitWidth = _chartParams.PrimaryMult * _sigmaEstimate

@@ -5,8 +5,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     ''' written by one routine stays in place for later routines and later calls until it is
     ''' overwritten. Numeric fields start at zero.
     ''' </summary>
-    Dim _scratchOne As Double
-    Dim _scratchTwo As Double
+    Dim _tailTestZ As Double
+    Dim _tailTestProb As Double
     Dim _breakParams As PlotData.BreakParmType
     Dim _breakCount As Integer
     Dim _biasCorrection As Double
@@ -15,7 +15,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _plotRight As Double
     Dim _countCorrection As Double
     Dim _pointIndex As Integer
-    Dim _plotBottom As Double
+    Dim _chartCenter As Double
     Dim _labelCount As Integer
     Dim _lowerQuantile As Double
     Dim _lineWidth As Double
@@ -54,8 +54,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _d3Constant As Double
     Dim _totalCount As Double
     Dim _d3Factor As Double
-    Dim _alphaLevel As Double
-    Dim _betaLevel As Double
+    Dim _valueMax As Double
+    Dim _valueMin As Double
     Dim _decimalDigits As Integer
     Dim _lastIndex As Integer
     Dim _indexMap() As Integer
@@ -66,8 +66,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _f1Factor As Double
     Dim _barWidth As Double
     Dim _barHeight As Double
-    Dim _pixelScale As Double
-    Dim _axisLength As Double
+    Dim _combinedSpread As Double
+    Dim _spreadSigma As Double
     Dim _dotRadius As Double
     Dim _sampleSize As Integer
     Dim _errorMessage As String
@@ -193,16 +193,12 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _columnOrder() As Integer
     Dim _meanXbar As Double
     Dim _sigmaLower As Double
-    ''' <summary>
-    ''' This scalar is a separate field from the two-dimensional _centerLine2 array. Assigning to
-    ''' one never updates the other.
-    ''' </summary>
-    Dim _centerLine As Double
+    Dim _limitLower As Double
     Dim _sampleCounts() As Integer
     Dim _meanShift As Double
     Dim _varianceValue As Double
     Dim _skewValue As Double
-    Dim _kurtosisValue As Double
+    Dim _limitUpper As Double
     Dim _chartParams As ChartDataModule.QCXbarParmsType
     Dim _controlLimitCount As Integer
     ''' <summary>
@@ -217,8 +213,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _flagArray() As Boolean
     Dim _sequenceNumber As Integer
     Dim _thresholdHigh As Double
-    Dim _thresholdLow As Double
-    Dim _deltaValue As Double
+    Dim _rangePlotMax As Double
+    Dim _rangePlotMin As Double
     Dim _shiftCount As Integer
     Dim _offsetArray() As Double
     ''' <summary>
@@ -233,7 +229,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _histogramCount As Integer
     Dim _epsilonValue As Double
     Dim _bucketCount As Integer
-    Dim _muValue As Double
+    Dim _sqrtMaxCount As Double
     Dim _currentRow As Integer
     Dim _currentLabel As String
     Dim _chartRangeLabel As String
@@ -249,15 +245,15 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _tolerance As Double
     Dim _toleranceArray() As Double
     Dim _covarianceMatrix(,) As Double
-    Dim _residualSum As Double
-    Dim _residualMean As Double
+    Dim _sdPlotMax As Double
+    Dim _sdPlotMin As Double
     Dim _correlationMatrix(,) As Double
     Dim _pivotValue As Double
     Dim _inverseMatrix(,) As Double
     Dim _determinant As Double
     Dim _traceValue As Double
-    Dim _normValue As Double
-    Dim _logValue As Double
+    Dim _secondaryLower As Double
+    Dim _secondaryUpper As Double
     ''' <summary>
     ''' This is a separate counter from _rulerCount2. Code that relies on one must not assume the
     ''' other holds the same count.
@@ -271,9 +267,9 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     ''' Same two-dimensional rule as _cells applies here. Only the last dimension can change under
     ''' ReDim Preserve.
     ''' </summary>
-    Dim _centerLine2(,) As Double
-    Dim _initialXbar(,) As Double
-    Dim _transformMatrix(,) As Double
+    Dim _segmentSigmas(,) As Double
+    Dim _initialSigmas(,) As Double
+    Dim _trimmedSigmas(,) As Double
     Dim _sigmaEstimate As Double
     Dim _scatterPlots() As ChartStructures.ScatterPlotType
     Dim _plotCaption As String
@@ -287,28 +283,28 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _ssCountSum As Double
     Dim _ssTotalSum As Double
     Dim _chartType As Integer
-    Dim _pixelOffset As Double
+    Dim _sampleSd As Double
     ''' <summary>
     ''' Integer cells default to zero once the array is allocated. A zero entry therefore cannot be
     ''' told apart from an unset entry without a separate count such as _cellIndexCount.
     ''' </summary>
     Dim _cellIndices(,) As Integer
     Dim _cellIndexCount As Integer
-    Dim _innerRadius As Double
-    Dim _outerRadius As Double
-    Dim _arcAngle As Double
+    Dim _pooledExpected As Double
+    Dim _pooledObserved As Double
+    Dim _upperCusum As Double
     Dim _lowerCusum As Double
     Dim _angleArray() As Double
-    Dim _lambdaValue As Double
-    Dim _etaValue As Double
-    Dim _piValue As Double
+    Dim _pooledVariance As Double
+    Dim _shapiroW As Double
+    Dim _shapiroProb As Double
     Dim _limitWidth As Double
-    Dim _sdValue As Double
-    Dim _kappaValue As Double
+    Dim _trimSigma As Double
+    Dim _trimCenter As Double
     Dim _offsetIndices() As Integer
-    Dim _sigmaRatio As Double
+    Dim _upperTrimLimit As Double
     Dim _iterationLimit As Integer
-    Dim _chiValue As Double
+    Dim _currentXbar As Double
     Dim _groupLimit As Integer
     Dim _factorsExtra() As StatisticalTypes.FactorType
     Dim _varInfo As ImportSettings.VarInfoType
@@ -316,24 +312,24 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _valueItemsAlt() As ValueModule.ValueType
     Dim _axisLabels() As String
     Dim _segmentNames() As String
-    Dim _minimumValue As Double
+    Dim _rawValue As Double
     Dim _binBoundary As Double
-    Dim _averageValue As Double
+    Dim _binUpperBoundary As Double
     Dim _medianValue As Double
-    Dim _modeValue As Double
-    Dim _rangeSpan As Double
+    Dim _meanPlotMax As Double
+    Dim _meanPlotMin As Double
     Dim _initialMeans(,) As Double
-    Dim _lowerLimits(,) As Double
-    Dim _matrixF(,) As Double
+    Dim _segmentCenters(,) As Double
+    Dim _trimmedCenters(,) As Double
     Dim _matrixRank As Integer
-    Dim _eigenValues() As Double
-    Dim _eigenScale As Double
+    Dim _baselineValues() As Double
+    Dim _limitHalfWidth As Double
     Dim _dataCells() As Object
     Dim _bucket As Integer
-    Dim _beta0 As Double
-    Dim _beta1 As Double
-    Dim _beta2 As Double
-    Dim _beta3 As Double
+    Dim _limitsMax As Double
+    Dim _limitsMin As Double
+    Dim _subgroupMax As Double
+    Dim _subgroupMin As Double
     Dim _coefficientArray() As Double
     Dim _residualSeries() As Double
     Dim _labelNames() As String
@@ -341,16 +337,16 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
     Dim _exportPath As String
     Dim _baselineValue As Double
     Dim _extraCells() As Object
-    Dim _varianceSum As Double
-    Dim _scaleSum As Double
+    Dim _spreadAxisMax As Double
+    Dim _spreadAxisMin As Double
     Dim _weightSeries() As Double
     Dim _expectedArray() As Double
     Dim _observedValue As Double
     ' The inner edges of the capability bins (ControlChartHelpers.CapabilityBinEdges).
     Dim _deviationArray() As Double = ControlChartHelpers.CapabilityBinEdges()
-    Dim _chiSquare As Double
-    Dim _dfValue As Double
-    Dim _pValue As Double
+    Dim _lowerZ As Double
+    Dim _upperZ As Double
+    Dim _zValue As Double
     Dim _outputIndex As Integer
     Dim _outputName As String
 
@@ -369,7 +365,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
         ' The counts of plots written, by kind (1 control charts, 2 histograms).
         ReDim _codeArray(2)
         FillReportHeader()
-        ' Level 1 estimates the limits and reports them; level 2 reuses its tables (_initialXbar,
+        ' Level 1 estimates the limits and reports them; level 2 reuses its tables (_initialSigmas,
         ' _initialMeans) to draw the charts (its report holds the plots) and report the segments.
         For _levelCount = 1 To 2
             ComputeChartData()
