@@ -6,41 +6,41 @@ Partial Friend NotInheritable Class ReportTableBuilder
         ' With fewer than three factors there is no triple to tabulate, so no table is written.
         If DefaultMaxLength < 3 Then Exit Sub
         ReDim Formats(3)
-        ' The loops visit each triple once, with BottomMargin < TopMargin < ZoomLevel. For
+        ' The loops visit each triple once, with FirstFactor < SecondFactor < ThirdFactor. For
         ' example, 4 factors give 4 triples: 123, 124, 134 and 234.
-        For BottomMargin = 1 To DefaultMaxLength - 1
+        For FirstFactor = 1 To DefaultMaxLength - 1
             AppHelpers.Tick()
-            Formats(1) = ColumnFactors(BottomMargin).VarName
-            For TopMargin = BottomMargin + 1 To DefaultMaxLength
-                Formats(2) = ColumnFactors(TopMargin).VarName
-                For ZoomLevel = TopMargin + 1 To DefaultMaxLength
-                    Formats(3) = ColumnFactors(ZoomLevel).VarName
+            Formats(1) = ColumnFactors(FirstFactor).VarName
+            For SecondFactor = FirstFactor + 1 To DefaultMaxLength
+                Formats(2) = ColumnFactors(SecondFactor).VarName
+                For ThirdFactor = SecondFactor + 1 To DefaultMaxLength
+                    Formats(3) = ColumnFactors(ThirdFactor).VarName
                     ' Both cubes are re-created for every triple. Without this, sums and counts
                     ' would carry over from the previous triple.
-                    ReDim clsNotCorrected(1, 1, 1)
+                    ReDim CubeSums(1, 1, 1)
                     ReDim CubeCounts(1, 1, 1)
                     For LastRank = 1 To _sampleCount
                         ' Only a sign of exactly -1 goes to index 0. Any other value, including 0,
                         ' goes to index 1.
-                        If _signMatrix(LastRank, BottomMargin) = -1 Then
-                            RightMargin = 0
+                        If _signMatrix(LastRank, FirstFactor) = -1 Then
+                            FirstLevel = 0
                         Else
-                            RightMargin = 1
+                            FirstLevel = 1
                         End If
-                        If _signMatrix(LastRank, TopMargin) = -1 Then
-                            LeftMargin = 0
+                        If _signMatrix(LastRank, SecondFactor) = -1 Then
+                            SecondLevel = 0
                         Else
-                            LeftMargin = 1
+                            SecondLevel = 1
                         End If
-                        If _signMatrix(LastRank, ZoomLevel) = -1 Then
-                            TiesMethod = 0
+                        If _signMatrix(LastRank, ThirdFactor) = -1 Then
+                            ThirdLevel = 0
                         Else
-                            TiesMethod = 1
+                            ThirdLevel = 1
                         End If
                         ' Each cell totals the residuals of its cases. The matching CubeCounts
                         ' cell counts how many cases fell there.
-                        clsNotCorrected(RightMargin, LeftMargin, TiesMethod) = clsNotCorrected(RightMargin, LeftMargin, TiesMethod) + Residuals(LastRank)
-                        CubeCounts(RightMargin, LeftMargin, TiesMethod) = CubeCounts(RightMargin, LeftMargin, TiesMethod) + 1
+                        CubeSums(FirstLevel, SecondLevel, ThirdLevel) = CubeSums(FirstLevel, SecondLevel, ThirdLevel) + Residuals(LastRank)
+                        CubeCounts(FirstLevel, SecondLevel, ThirdLevel) = CubeCounts(FirstLevel, SecondLevel, ThirdLevel) + 1
                     Next LastRank
                     ' ItemHeight is reset per triple, because the table below is written only if
                     ' it is still 0 after all eight calls.
@@ -51,42 +51,42 @@ Partial Friend NotInheritable Class ReportTableBuilder
                     ' All three arguments are 0 here, so their order does not matter. The later
                     ' calls pass clsn3 first, and their step comments list the values in call
                     ' order.
-                    RotationEncoder.ClsTransPostHocCount(clsn1, clsn2, clsn3, clsNotCorrected, CubeCounts, ItemHeight, Kurtosis)
+                    RotationEncoder.ClsTransPostHocCount(clsn1, clsn2, clsn3, CubeSums, CubeCounts, ItemHeight, Mean000)
                     clsn3 = 1 ' Step 1,0,0
                     clsn2 = 0
                     clsn1 = 0
-                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, clsNotCorrected, CubeCounts, ItemHeight, Skewness)
+                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean100)
                     clsn3 = 0 ' Step 0,1,0
                     clsn2 = 1
                     clsn1 = 0
-                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, clsNotCorrected, CubeCounts, ItemHeight, Variance)
+                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean010)
                     clsn3 = 1
                     clsn2 = 1
                     clsn1 = 0
-                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, clsNotCorrected, CubeCounts, ItemHeight, StdDeviation)
+                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean110)
                     clsn3 = 0
                     clsn2 = 0
                     clsn1 = 1
-                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, clsNotCorrected, CubeCounts, ItemHeight, MedianValue)
+                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean001)
                     clsn3 = 1
                     clsn2 = 0
                     clsn1 = 1
-                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, clsNotCorrected, CubeCounts, ItemHeight, MeanValue)
+                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean101)
                     clsn3 = 0
                     clsn2 = 1
                     clsn1 = 1
-                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, clsNotCorrected, CubeCounts, ItemHeight, MaxValue)
+                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean011)
                     clsn3 = 1
                     clsn2 = 1
                     clsn1 = 1
-                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, clsNotCorrected, CubeCounts, ItemHeight, MinValue)
+                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean111)
                     If ItemHeight = 0 Then
                         ReportSettings.LayoutSettings.ReportStyle = 11
                         ReportPrinter.PrintReport(Chart)
                         ReportPrinter.SetPosition(Chart, 1, 1)
                         Chart.FirstSectionTitle = 1
-                        ReportPrinter.WriteTitle(_labels(11) & ColumnFactors(TopMargin).VarName & StringTable2.GetText(512488) & ColumnFactors(BottomMargin).VarName & _
-                                             StringTable2.GetText(512488) & ColumnFactors(ZoomLevel).VarName & StringTable2.GetText(819999) & _
+                        ReportPrinter.WriteTitle(_labels(11) & ColumnFactors(SecondFactor).VarName & StringTable2.GetText(512488) & ColumnFactors(FirstFactor).VarName & _
+                                             StringTable2.GetText(512488) & ColumnFactors(ThirdFactor).VarName & StringTable2.GetText(819999) & _
                                              Factors(1).VarName, 0, Chart)
                         ReportPrinter.AddSection(1, 11, _sectionIndex, Sections)
                         ReportPrinter.Commit(Chart)
@@ -95,30 +95,30 @@ Partial Friend NotInheritable Class ReportTableBuilder
                         ' the level columns.
                         ReportPrinter.WriteCell("", 0, Formats(1), 0, Formats(1), 0, Formats(1), 0, Formats(1), 0, Chart)
                         ' The first factor's levels head the columns in pairs: 1, 1, 2, 2.
-                        ReportPrinter.WriteCell("", 0, SecondaryGrid(BottomMargin, 1), 0, SecondaryGrid(BottomMargin, 1), 0, SecondaryGrid(BottomMargin, 2), 0, SecondaryGrid(BottomMargin, 2), 0, Chart)
+                        ReportPrinter.WriteCell("", 0, SecondaryGrid(FirstFactor, 1), 0, SecondaryGrid(FirstFactor, 1), 0, SecondaryGrid(FirstFactor, 2), 0, SecondaryGrid(FirstFactor, 2), 0, Chart)
                         ReportPrinter.WriteCell("", 0, Formats(3), 0, Formats(3), 0, Formats(3), 0, Formats(3), 0, Chart)
                         ' The third factor's levels alternate under them: 1, 2, 1, 2. Each column
                         ' is therefore one pair of levels of the first and third factors.
-                        ReportPrinter.WriteCell(Formats(2), 0, SecondaryGrid(ZoomLevel, 1), 0, SecondaryGrid(ZoomLevel, 2), 0, SecondaryGrid(ZoomLevel, 1), 0, SecondaryGrid(ZoomLevel, 2), 0, Chart)
+                        ReportPrinter.WriteCell(Formats(2), 0, SecondaryGrid(ThirdFactor, 1), 0, SecondaryGrid(ThirdFactor, 2), 0, SecondaryGrid(ThirdFactor, 1), 0, SecondaryGrid(ThirdFactor, 2), 0, Chart)
                         ReportPrinter.SetPosition(Chart, 0, 0)
                         ' This row holds the outputs of the steps whose middle digit is 0, in the
                         ' order 0,0,0; 0,0,1; 1,0,0; 1,0,1. It matches the column order set by the
                         ' two header rows.
-                        ReportPrinter.WriteCell(SecondaryGrid(TopMargin, 1), 0, FormatHelpers.FormatNumber(Kurtosis, NumberFormat), Alignment, _
-                                                FormatHelpers.FormatNumber(MedianValue, NumberFormat), Alignment, _
-                                                FormatHelpers.FormatNumber(Skewness, NumberFormat), Alignment, _
-                                                FormatHelpers.FormatNumber(MeanValue, NumberFormat), Alignment, Chart)
+                        ReportPrinter.WriteCell(SecondaryGrid(SecondFactor, 1), 0, FormatHelpers.FormatNumber(Mean000, NumberFormat), Alignment, _
+                                                FormatHelpers.FormatNumber(Mean001, NumberFormat), Alignment, _
+                                                FormatHelpers.FormatNumber(Mean100, NumberFormat), Alignment, _
+                                                FormatHelpers.FormatNumber(Mean101, NumberFormat), Alignment, Chart)
                         ' This row holds the steps whose middle digit is 1, in the same column
                         ' order.
-                        ReportPrinter.WriteCell(SecondaryGrid(TopMargin, 2), 0, FormatHelpers.FormatNumber(Variance, NumberFormat), Alignment, _
-                                                FormatHelpers.FormatNumber(MaxValue, NumberFormat), Alignment, _
-                                                FormatHelpers.FormatNumber(StdDeviation, NumberFormat), Alignment, _
-                                                FormatHelpers.FormatNumber(MinValue, NumberFormat), Alignment, Chart)
+                        ReportPrinter.WriteCell(SecondaryGrid(SecondFactor, 2), 0, FormatHelpers.FormatNumber(Mean010, NumberFormat), Alignment, _
+                                                FormatHelpers.FormatNumber(Mean011, NumberFormat), Alignment, _
+                                                FormatHelpers.FormatNumber(Mean110, NumberFormat), Alignment, _
+                                                FormatHelpers.FormatNumber(Mean111, NumberFormat), Alignment, Chart)
                         ReportPrinter.Commit(Chart)
                     End If
-                Next ZoomLevel
-            Next TopMargin
-        Next BottomMargin
+                Next ThirdFactor
+            Next SecondFactor
+        Next FirstFactor
     End Sub
     Private Sub WriteSummaryReport()
         ' The style grows with the number of factors. For example, 4 factors give style 16.

@@ -27,26 +27,26 @@ Namespace Charting
         Private ClassCount As Integer
         Private BinCount As Integer
         Private Dimension As Integer
-        Private MinValue As Double
-        Private MaxValue As Double
-        Private MeanValue As Double
-        Private MedianValue As Double
-        Private StdDeviation As Double
-        Private Variance As Double
-        Private Skewness As Double
-        Private Kurtosis As Double
-        Private TiesMethod As Integer
+        Private Mean111 As Double
+        Private Mean011 As Double
+        Private Mean101 As Double
+        Private Mean001 As Double
+        Private Mean110 As Double
+        Private Mean010 As Double
+        Private Mean100 As Double
+        Private Mean000 As Double
+        Private ThirdLevel As Integer
         Private CubeCounts(,,) As Integer
-        Private clsNotCorrected(,,) As Double
-        Private ZoomLevel As Integer
+        Private CubeSums(,,) As Double
+        Private ThirdFactor As Integer
         Private OriginX As Double
         Private OriginY As Double
         Private CellWidth As Double
         Private CellHeight As Double
-        Private LeftMargin As Integer
-        Private RightMargin As Integer
-        Private TopMargin As Integer
-        Private BottomMargin As Integer
+        Private SecondLevel As Integer
+        Private FirstLevel As Integer
+        Private SecondFactor As Integer
+        Private FirstFactor As Integer
         Private LegendColumns As Integer
         Private LegendRows As Integer
         Private AxisMinX As Double
