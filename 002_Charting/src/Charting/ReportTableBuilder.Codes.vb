@@ -233,7 +233,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
             For HistogramBins = 1 To Anchor
                'ADD COMPLETION TO SECOND-ORDER MODEL TERM
                CandidateWord = Categories(HistogramBins) & Keys(FirstRank)
-               Call RotationEncoder.EncodeInPlace(CandidateWord)
+               Call RotationEncoder.ReduceEffectWord(CandidateWord)
                'CHECK FOR MODEL TERM OCCURRING MORE THAN ONCE
                TickCount = 0   'EQUALS 0 IF UNIQUE
                For LabelRotation = 1 To ItemLimit

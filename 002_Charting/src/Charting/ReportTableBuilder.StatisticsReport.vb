@@ -31,7 +31,7 @@ Partial Friend NotInheritable Class ReportTableBuilder
 			' entries left from an earlier term are never shown.
 			For GridRows = 1 To ItemLimit
 				CandidateWord = Categories(GridRows) & ColumnNames(FirstRank)
-				RotationEncoder.EncodeInPlace(CandidateWord)
+				RotationEncoder.ReduceEffectWord(CandidateWord)
 				' An encoded alternative equal to the term's own name is skipped so it is not
 				' listed twice.
 				If Len(CandidateWord) <= MaxLength And CandidateWord <> ColumnNames(FirstRank) Then

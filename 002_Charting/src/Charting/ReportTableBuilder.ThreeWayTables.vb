@@ -51,35 +51,35 @@ Partial Friend NotInheritable Class ReportTableBuilder
                     ' All three arguments are 0 here, so their order does not matter. The later
                     ' calls pass clsn3 first, and their step comments list the values in call
                     ' order.
-                    RotationEncoder.ClsTransPostHocCount(clsn1, clsn2, clsn3, CubeSums, CubeCounts, ItemHeight, Mean000)
+                    RotationEncoder.CubeCellMean(clsn1, clsn2, clsn3, CubeSums, CubeCounts, ItemHeight, Mean000)
                     clsn3 = 1 ' Step 1,0,0
                     clsn2 = 0
                     clsn1 = 0
-                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean100)
+                    RotationEncoder.CubeCellMean(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean100)
                     clsn3 = 0 ' Step 0,1,0
                     clsn2 = 1
                     clsn1 = 0
-                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean010)
+                    RotationEncoder.CubeCellMean(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean010)
                     clsn3 = 1
                     clsn2 = 1
                     clsn1 = 0
-                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean110)
+                    RotationEncoder.CubeCellMean(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean110)
                     clsn3 = 0
                     clsn2 = 0
                     clsn1 = 1
-                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean001)
+                    RotationEncoder.CubeCellMean(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean001)
                     clsn3 = 1
                     clsn2 = 0
                     clsn1 = 1
-                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean101)
+                    RotationEncoder.CubeCellMean(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean101)
                     clsn3 = 0
                     clsn2 = 1
                     clsn1 = 1
-                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean011)
+                    RotationEncoder.CubeCellMean(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean011)
                     clsn3 = 1
                     clsn2 = 1
                     clsn1 = 1
-                    RotationEncoder.ClsTransPostHocCount(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean111)
+                    RotationEncoder.CubeCellMean(clsn3, clsn2, clsn1, CubeSums, CubeCounts, ItemHeight, Mean111)
                     If ItemHeight = 0 Then
                         ReportSettings.LayoutSettings.ReportStyle = 11
                         ReportPrinter.PrintReport(Chart)

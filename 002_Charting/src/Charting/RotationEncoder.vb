@@ -2,7 +2,7 @@ Namespace Charting
 Module RotationEncoder
     '-----------------------------------------------------------------------------------------------------------------------
 
-    Public Sub EncodeInPlace(ByRef MySet As String)            'Remove duplicate characters in a set
+    Public Sub ReduceEffectWord(ByRef MySet As String)            'Remove duplicate characters in a set
         '---------------------------------------------------------------------------------------------------------------------
         Dim Mat() As Integer, I As Integer, hold() As Integer, n As Integer, num As Integer, Msg As String
         Msg = StringTable2.GetText(50052)
@@ -40,7 +40,7 @@ Module RotationEncoder
     ''' The mean residual of cell (i, j, k) of a 2 x 2 x 2 split: its sum over its case count. A cell
     ''' with no cases sets emptyFlag to 1 and leaves mean unchanged.
     ''' </summary>
-    Public Sub ClsTransPostHocCount(ByVal i As Integer, ByVal j As Integer, ByVal k As Integer, ByRef sums(,,) As Double, ByRef counts(,,) As Integer, ByRef emptyFlag As Integer, ByRef mean As Double)
+    Public Sub CubeCellMean(ByVal i As Integer, ByVal j As Integer, ByVal k As Integer, ByRef sums(,,) As Double, ByRef counts(,,) As Integer, ByRef emptyFlag As Integer, ByRef mean As Double)
         If counts(i, j, k) = 0 Then
             emptyFlag = 1
         Else
