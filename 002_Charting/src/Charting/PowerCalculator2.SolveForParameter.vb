@@ -1,12 +1,12 @@
 Partial Module PowerCalculator2
 
 	''' <summary>
-	''' Dex 0 derives P1 from P0 and Parm. Dex 1 derives P0 from P1 and Parm. Any other Dex derives
+	''' Unknown 0 derives P1 from P0 and Parm. Unknown 1 derives P0 from P1 and Parm. Any other Unknown derives
 	''' Parm from P0 and P1. BoundFlag 1 or 2 reports clamping at the low or high end.
 	''' </summary>
-	Public Sub SolveForParameter(ByRef Dex As Integer, ByRef WhichParm As Integer, ByRef Parm As Double, ByRef P0 As Double, ByRef P1 As Double, ByRef BoundFlag As Integer)
+	Public Sub SolveForParameter(ByRef Unknown As Integer, ByRef WhichParm As Integer, ByRef Parm As Double, ByRef P0 As Double, ByRef P1 As Double, ByRef BoundFlag As Integer)
         BoundFlag = 0
-        If Dex = 0 Then
+        If Unknown = 0 Then
             If Parm = -1.7E+308 Then
                 P1 = -1.7E+308
                 Return
@@ -45,7 +45,7 @@ Partial Module PowerCalculator2
                     P1 = Parm * P0 / (1 - P0)
                     P1 = P1 / (1 + P1)
             End Select
-        ElseIf Dex = 1 Then
+        ElseIf Unknown = 1 Then
             If Parm = -1.7E+308 Then
                 P0 = -1.7E+308
                 Return
