@@ -9,7 +9,7 @@ Partial Public NotInheritable Class ARIMA11
 		RegressorCount = ConvergedFlag + ArrayStart * ModelType + Differences + ArrayEnd * ModelType
 		ReDim BackupVector(DataCount)
 		ReDim UpperLimits(RegressorCount)
-		Dim leadCount As Integer = Charting.MathHelper.ScaleValue(PaddingLength, 1)
+		Dim leadCount As Integer = Charting.MathHelper.Larger(PaddingLength, 1)
 		SeasonalDifferenceOrder = leadCount
 		ReDim ReserveVector(SeasonalDifferenceOrder)
 		Charting.ArimaModule.ComputeMaPolynomial(SeasonalDifferenceOrder, ArOrder2, IterationCount2, Differences, ArrayEnd, ModelType, ConvergedFlag, ArrayStart, DataCount, RegressorCount, ArCoefficients2, ErrorsA, CoefficientsB, ErrorsB, ReserveVector, BackupVector, UpperLimits)

@@ -164,7 +164,7 @@ Partial Public NotInheritable Class ARIMA11
             GraphData.X = StringTable2.GetText(171937)
             GraphData.T = StringTable2.GetText(808854) & GraphData.Y
 
-            Call KMPlotHelpers.Render(KMPlotHelpers.PlotKind.DualGroupPlain, MathHelper.ScaleValue(DataLength, LastPlotIndex), LinePlotLines, GraphData, LoopCounterA, LoopCounterB, _
+            Call KMPlotHelpers.Render(KMPlotHelpers.PlotKind.DualGroupPlain, MathHelper.Larger(DataLength, LastPlotIndex), LinePlotLines, GraphData, LoopCounterA, LoopCounterB, _
                            DifferenceOrder, NameList, ReportSections, OwnerPanel)
         Catch ex As Exception
             ErrorMessage = StringTable2.GetText(808871)

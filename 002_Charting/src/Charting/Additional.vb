@@ -260,7 +260,7 @@ Module EquivalenceEvaluator
             test.PValue1 = 1 - MathHelper2.NormalCdf(lowerZ)
             '1 - SNORM(z) is the one-sided p-value
             test.PValue2 = 1 - MathHelper2.NormalCdf(upperZ)
-            test.PValue = MathHelper.ScaleValue(test.PValue1, test.PValue2)
+            test.PValue = MathHelper.Larger(test.PValue1, test.PValue2)
             ' Rejection needs PValue strictly below alpha, so equality keeps the other decision.
             If test.PValue < alpha Then
                 test.Decision = rejectText & CStr(test.UpBound)
@@ -297,7 +297,7 @@ Module EquivalenceEvaluator
             test.ConfidenceLimit.Upper = test.ConfidenceLimit.Value + test.ZScore * se
             test.PValue1 = 1 - MathHelper2.NormalCdf(lowerZ)
             test.PValue2 = 1 - MathHelper2.NormalCdf(upperZ)
-            test.PValue = MathHelper.ScaleValue(test.PValue1, test.PValue2)
+            test.PValue = MathHelper.Larger(test.PValue1, test.PValue2)
             If test.PValue < alpha Then
                 test.Decision = StringTable2.GetText(710204)
             Else

@@ -560,7 +560,7 @@ Partial Module AgreementStatistics
                 alpha = 1 - confidence / 100.0#
 
                 '   Compute the confidence limits of kappa 
-                Me.LowerBound = MathHelper.ScaleValue(Kappa - StandardError * Math.Abs(MathHelper2.InverseNormal(alpha / 2.0#)), -1.0#)
+                Me.LowerBound = MathHelper.Larger(Kappa - StandardError * Math.Abs(MathHelper2.InverseNormal(alpha / 2.0#)), -1.0#)
                 Me.UpperBound = MathHelper.Minimum(Kappa + StandardError * Math.Abs(MathHelper2.InverseNormal(alpha / 2.0#)), 1.0#)
 
 

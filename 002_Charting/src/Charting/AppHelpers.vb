@@ -819,7 +819,7 @@ Partial Module AppHelpers
         Dim idx As Integer
         For idx = 1 To count
             list.Items.Add(items(idx))
-            width = CInt(MathHelper.ScaleValue(width, graphics.MeasureString(items(idx), list.Font).Width + DpiScaler.ScaleByDpi(25)))
+            width = CInt(MathHelper.Larger(width, graphics.MeasureString(items(idx), list.Font).Width + DpiScaler.ScaleByDpi(25)))
         Next idx
         list.ColumnWidth = width
     End Sub
@@ -845,7 +845,7 @@ Partial Module AppHelpers
             list.Items.Add(items(order(idx)))
             'CHECK THE ITEM IF THE DATA VALUE IS "1".
             list.SetItemChecked(idx - 1, checkValues(order(idx)) = 1)
-            width = CInt(MathHelper.ScaleValue(width, graphics.MeasureString(items(order(idx)), list.Font).Width + DpiScaler.ScaleByDpi(19)))
+            width = CInt(MathHelper.Larger(width, graphics.MeasureString(items(order(idx)), list.Font).Width + DpiScaler.ScaleByDpi(19)))
         Next idx
         ' The list width is split evenly over Floor(list.Width / width) columns, less 2 or 3
         ' scaled pixels. A width of 300 with item width 140 gives 2 columns of 150 less 3.

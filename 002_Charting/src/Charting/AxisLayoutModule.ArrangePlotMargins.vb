@@ -74,9 +74,9 @@ XXX:
             ' SPACE FOR THE BOTTOM AXIS
             MajorTick = GeometryUtil.GetTic(.Axis(2).TickMajor)
             MinorTick = GeometryUtil.GetTic(.Axis(2).TickMinor)
-            ' Set to zero on every pass before ScaleValue is given it.
+            ' Set to zero on every pass before Larger is given it.
             .Axis(2).DataTickLength = 0
-            .Meta.AxisLoc(2) += MathHelper.ScaleValue(MajorTick, MinorTick, .Axis(2).DataTickLength)
+            .Meta.AxisLoc(2) += MathHelper.Larger(MajorTick, MinorTick, .Axis(2).DataTickLength)
 
             ' ALLOW FOR AXIS LINE THICKNESS
             If .Axis(2).Line.Active Then
@@ -125,7 +125,7 @@ XXX:
             MajorTick = GeometryUtil.GetTic(.Axis(3).TickMajor)
             MinorTick = GeometryUtil.GetTic(.Axis(3).TickMinor)
             .Axis(3).DataTickLength = 0
-            TopLoc += MathHelper.ScaleValue(MajorTick, MinorTick, .Axis(3).DataTickLength)
+            TopLoc += MathHelper.Larger(MajorTick, MinorTick, .Axis(3).DataTickLength)
 
             ' SPACE FOR THE REFERENCE LINE AXIS LABEL IF VALID
             With .Axis(3)
@@ -237,7 +237,7 @@ YY:
             MajorTick = GeometryUtil.GetTic(.Axis(0).TickMajor)
             MinorTick = GeometryUtil.GetTic(.Axis(0).TickMinor)
             .Axis(0).DataTickLength = 0
-            .Meta.AxisLoc(0) += MathHelper.ScaleValue(MajorTick, MinorTick, .Axis(0).DataTickLength)
+            .Meta.AxisLoc(0) += MathHelper.Larger(MajorTick, MinorTick, .Axis(0).DataTickLength)
 
             ' ALLOW FOR AXIS LINE THICKNESS
             If .Axis(0).Line.Active Then
@@ -266,7 +266,7 @@ YY:
             MajorTick = GeometryUtil.GetTic(.Axis(1).TickMajor)
             MinorTick = GeometryUtil.GetTic(.Axis(1).TickMinor)
             .Axis(1).DataTickLength = 0
-            RightLoc += MathHelper.ScaleValue(MajorTick, MinorTick, .Axis(1).DataTickLength)
+            RightLoc += MathHelper.Larger(MajorTick, MinorTick, .Axis(1).DataTickLength)
 
             ' ALLOW FOR AXIS LINE THICKNESS
             If .Axis(1).Line.Active Then

@@ -813,9 +813,9 @@ Partial Module AxisLayoutModule
                         For groupIdx = 1 To .NumGroups
                             With .Groups(groupIdx)
                                 yMin = MathHelper.MinValue(yMin, .YMinMax.Min)
-                                yMax = MathHelper.ScaleValue(yMax, .YMinMax.Max)
+                                yMax = MathHelper.Larger(yMax, .YMinMax.Max)
                                 xMin = MathHelper.MinValue(xMin, .XMinMax.Min)
-                                xMax = MathHelper.ScaleValue(xMax, .XMinMax.Max)
+                                xMax = MathHelper.Larger(xMax, .XMinMax.Max)
                             End With
                         Next
                     End With
@@ -839,7 +839,7 @@ Partial Module AxisLayoutModule
                 ' combined with the axis value and also becomes the source extent. That data value
                 ' then maps onto axisXMin before the second widening.
                 If .DataBounds.XMin <> -1.7e+308 Then
-                    axisXMin = MathHelper.ScaleValue(.DataBounds.XMin, axisXMin)
+                    axisXMin = MathHelper.Larger(.DataBounds.XMin, axisXMin)
                     xMin = .DataBounds.XMin
                 End If
                 If .DataBounds.XMax <> -1.7e+308 Then
@@ -847,7 +847,7 @@ Partial Module AxisLayoutModule
                     xMax = .DataBounds.XMax
                 End If
                 If .DataBounds.YMin <> -1.7e+308 Then
-                    axisYMin = MathHelper.ScaleValue(.DataBounds.YMin, axisYMin)
+                    axisYMin = MathHelper.Larger(.DataBounds.YMin, axisYMin)
                     yMin = .DataBounds.YMin
                 End If
                 ' boundYMin and boundYMax are copied whether or not they are set. The clamps
@@ -901,9 +901,9 @@ Partial Module AxisLayoutModule
                                         ' scaling, so a scaled point can never sit outside
                                         ' axisXMin..axisXMax or axisYMin..axisYMax.
                                         .XYData(pointIdx).X = MathHelper.MinValue(.XYData(pointIdx).X, axisXMax)
-                                        .XYData(pointIdx).X = MathHelper.ScaleValue(.XYData(pointIdx).X, axisXMin)
+                                        .XYData(pointIdx).X = MathHelper.Larger(.XYData(pointIdx).X, axisXMin)
                                         .XYData(pointIdx).Y = MathHelper.MinValue(.XYData(pointIdx).Y, axisYMax)
-                                        .XYData(pointIdx).Y = MathHelper.ScaleValue(.XYData(pointIdx).Y, axisYMin)
+                                        .XYData(pointIdx).Y = MathHelper.Larger(.XYData(pointIdx).Y, axisYMin)
                                         ' Lower and Upper are clamped to the raw DataBounds
                                         ' values, and only for bounds that are set. X and Y are
                                         ' clamped to the widened axis limits instead.
@@ -912,8 +912,8 @@ Partial Module AxisLayoutModule
                                             .XYData(pointIdx).Upper = MathHelper.MinValue(.XYData(pointIdx).Upper, boundYMax)
                                         End If
                                         If boundYMin <> -1.7e+308 Then
-                                            .XYData(pointIdx).Lower = MathHelper.ScaleValue(.XYData(pointIdx).Lower, boundYMin)
-                                            .XYData(pointIdx).Upper = MathHelper.ScaleValue(.XYData(pointIdx).Upper, boundYMin)
+                                            .XYData(pointIdx).Lower = MathHelper.Larger(.XYData(pointIdx).Lower, boundYMin)
+                                            .XYData(pointIdx).Upper = MathHelper.Larger(.XYData(pointIdx).Upper, boundYMin)
                                         End If
                                         ' This runs after the clamps, so each group's range
                                         ' reflects the clamped X and Y.

@@ -202,7 +202,7 @@ End Sub
         ' -1.7E+308 marks a missing bound. In that case the axis minimum is the target and
         ' DataMinNice is the source.
         If plot.DataBounds.XMin <> -1.7E+308 Then
-            axisXMin = MathHelper.ScaleValue(plot.DataBounds.XMin, plot.Axis(3).Ref.Minimum)
+            axisXMin = MathHelper.Larger(plot.DataBounds.XMin, plot.Axis(3).Ref.Minimum)
             dataXMin = plot.DataBounds.XMin
         Else
             axisXMin = plot.Axis(3).Ref.Minimum
@@ -220,7 +220,7 @@ End Sub
         Dim axisYMin As Double
         Dim axisYMax As Double
         If plot.DataBounds.YMin <> -1.7E+308 Then
-            axisYMin = MathHelper.ScaleValue(plot.DataBounds.YMin, plot.Axis(0).Ref.Minimum)
+            axisYMin = MathHelper.Larger(plot.DataBounds.YMin, plot.Axis(0).Ref.Minimum)
             dataYMin = plot.DataBounds.YMin
         Else
             axisYMin = plot.Axis(0).Ref.Minimum

@@ -93,11 +93,11 @@ Partial Module AxisLayoutModule
                                 ' value. The x minimum comes only from the points themselves.
                                 limit = plotIn.LineData(lineIndex).Groups(groupIndex).XMinMax.Max
                                 If limit <> -1.7E+308 Then
-                                    xMax = MathHelper.ScaleValue(xMax, limit)
+                                    xMax = MathHelper.Larger(xMax, limit)
                                 End If
                                 limit = plotIn.LineData(lineIndex).Groups(groupIndex).YMinMax.Max
                                 If limit <> -1.7E+308 Then
-                                    yMax = MathHelper.ScaleValue(yMax, limit)
+                                    yMax = MathHelper.Larger(yMax, limit)
                                 End If
                                 limit = plotIn.LineData(lineIndex).Groups(groupIndex).YMinMax.Min
                                 If limit <> -1.7E+308 Then

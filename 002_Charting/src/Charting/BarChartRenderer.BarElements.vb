@@ -111,9 +111,9 @@ Namespace Charting
                 End If
                 ' IndBarGap is the space on each side of a bar, half of GapSubgroup percent of the
                 ' slot. With 96 px and 4 subgroups the slot is 24; GapSubgroup 25 gives a gap of
-                ' 3, and 24 - 2*3 = 18 is passed to ScaleValue.
+                ' 3, and 24 - 2*3 = 18 is passed to Larger.
                 IndBarGap = CInt(IndBarWidth * BarS.GapSubgroup / 100 / 2)
-                IndBarWidth = MathHelper.ScaleValue(IndBarWidth - IndBarGap * 2, 1)
+                IndBarWidth = MathHelper.Larger(IndBarWidth - IndBarGap * 2, 1)
                 LoSubTotalY = 0
                 PrevSubTotalY = 0
                 LoSubTotalNY = 0

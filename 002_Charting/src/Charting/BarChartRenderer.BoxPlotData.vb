@@ -28,8 +28,8 @@ Partial Module BarChartRenderer
             limits.NumPointsPerGroup = 1
         End If
 
-        boxPlot.SPL.NumGrp1s = MathHelper.ScaleValue(limits.NumGroups, 1)
-        boxPlot.SPL.NumGrp2s = MathHelper.ScaleValue(limits.NumSubGroups, 1)
+        boxPlot.SPL.NumGrp1s = MathHelper.Larger(limits.NumGroups, 1)
+        boxPlot.SPL.NumGrp2s = MathHelper.Larger(limits.NumSubGroups, 1)
         ' EXAMPLE: 4 GROUPS AND 2 SUBGROUPS IN TRIPLICATE GIVE 8 GROUPS AND 24 ROWS.
         boxPlot.SPL.NumGroups = boxPlot.SPL.NumGrp1s * boxPlot.SPL.NumGrp2s
         boxPlot.SPL.NumRows = boxPlot.SPL.NumGroups * limits.NumPointsPerGroup

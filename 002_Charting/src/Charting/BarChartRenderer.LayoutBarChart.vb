@@ -121,7 +121,7 @@ Partial Module BarChartRenderer
             '
             TickMAx = GeometryUtil.GetTic(.Axis(L).TickMajor)
             TickMIx = GeometryUtil.GetTic(.Axis(L).TickMinor)
-            .Meta.AxisLoc(iY) += MathHelper.ScaleValue(TickMAx, TickMIx, .Axis(L).DataTickLength)
+            .Meta.AxisLoc(iY) += MathHelper.Larger(TickMAx, TickMIx, .Axis(L).DataTickLength)
 
             '
             ' After accounting for the label and tick, we add half the line
@@ -173,7 +173,7 @@ Partial Module BarChartRenderer
             TickMIx = GeometryUtil.GetTic(.Axis(W).TickMinor)
 
             ' Account for the tick length and width.
-            AxLoc += MathHelper.ScaleValue(TickMAx, TickMIx, .Axis(W).DataTickLength)
+            AxLoc += MathHelper.Larger(TickMAx, TickMIx, .Axis(W).DataTickLength)
 
             ' Account for the Ref axis labels
             With .Axis(W)
@@ -270,7 +270,7 @@ Partial Module BarChartRenderer
 
             TickMAx = GeometryUtil.GetTic(.Axis(sIndex).TickMajor)
             TickMIx = GeometryUtil.GetTic(.Axis(sIndex).TickMinor)
-            .Meta.AxisLoc(o) += MathHelper.ScaleValue(TickMAx, TickMIx, .Axis(sIndex).DataTickLength)
+            .Meta.AxisLoc(o) += MathHelper.Larger(TickMAx, TickMIx, .Axis(sIndex).DataTickLength)
 
             ' After accounting for the label and tick, we add half the line
             ' width, if any, since the tick is centered on the line. Then we
@@ -296,7 +296,7 @@ Partial Module BarChartRenderer
             TickMIx = GeometryUtil.GetTic(.Axis(j).TickMinor)
 
             ' Account for the tick length and width.
-            RtLoc = RtLoc + MathHelper.ScaleValue(TickMAx, TickMIx, .Axis(j).DataTickLength)
+            RtLoc = RtLoc + MathHelper.Larger(TickMAx, TickMIx, .Axis(j).DataTickLength)
 
             ' Add half the line width of the right axis, if any.
             If .Axis(j).Line.Active Then

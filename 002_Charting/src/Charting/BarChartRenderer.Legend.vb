@@ -374,12 +374,12 @@ Namespace Charting
                                 Case 0 ' Fit to symbols
                                     Select Case pass
                                         Case 1
-                                            ModBoxHeight = MathHelper.ScaleValue(TextHeight, sym.Radius * 2.8)
+                                            ModBoxHeight = MathHelper.Larger(TextHeight, sym.Radius * 2.8)
                                         Case 2, 3
                                             ModBoxHeight = Legend.MaxBoxHeight
                                     End Select
                                 Case 1 ' Uniform (Fit to Text)
-                                    ModBoxHeight = MathHelper.ScaleValue(TextHeight, sym.Radius * 2.8)
+                                    ModBoxHeight = MathHelper.Larger(TextHeight, sym.Radius * 2.8)
                                     ' Fill in legend box with values.
                             End Select
 

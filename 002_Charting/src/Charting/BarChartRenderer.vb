@@ -114,9 +114,9 @@ Partial Module BarChartRenderer
                 ChartAxisHelpers.InitAxis(BarC.Meta.LoNum, BarC.Axis(BarC.Meta.LoNum))
                 ChartAxisHelpers.InitAxis(BarC.Meta.HiNum, BarC.Axis(BarC.Meta.HiNum))
 
-                BarC.BD.NumGroups = MathHelper.ScaleValue(BoxP_in.SPL.NumGroups, 1)
-                BarC.BD.NumGrp1s = MathHelper.ScaleValue(BoxP_in.SPL.NumGrp1s, 1)
-                BarC.BD.NumGrp2s = MathHelper.ScaleValue(BoxP_in.SPL.NumGrp2s, 1)
+                BarC.BD.NumGroups = MathHelper.Larger(BoxP_in.SPL.NumGroups, 1)
+                BarC.BD.NumGrp1s = MathHelper.Larger(BoxP_in.SPL.NumGrp1s, 1)
+                BarC.BD.NumGrp2s = MathHelper.Larger(BoxP_in.SPL.NumGrp2s, 1)
                 ' These arrays are used from index 1; index 0 stays unused.
                 ReDim BarC.BD.GroupName(BarC.BD.NumGroups)
                 ReDim BarC.BD.Grp1Name(BarC.BD.NumGrp1s)

@@ -245,7 +245,7 @@ Friend NotInheritable Class BoxCoxAnalysis
                 .F = 1
                 .X = BoxCox(J2).Lambda
                 ' Placed at the range ends, at a height derived from the first and last grid SDs.
-                .Y = MathHelper.ScaleValue(BoxCox(1).SD, BoxCox(NumStepsLambda).SD)
+                .Y = MathHelper.Larger(BoxCox(1).SD, BoxCox(NumStepsLambda).SD)
             End With
             K1 += 1
             With PV(K1)
@@ -254,7 +254,7 @@ Friend NotInheritable Class BoxCoxAnalysis
                 .W = 1
                 .F = 1
                 .X = BoxCox(J3).Lambda
-                .Y = MathHelper.ScaleValue(BoxCox(1).SD, BoxCox(NumStepsLambda).SD)
+                .Y = MathHelper.Larger(BoxCox(1).SD, BoxCox(NumStepsLambda).SD)
             End With
             For I = 1 To NumStepsLambda
                 If BoxCox(I).Lambda >= BoxCox(J2).Lambda AndAlso BoxCox(I).Lambda <= BoxCox(J3).Lambda Then

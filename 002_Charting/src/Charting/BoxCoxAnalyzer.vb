@@ -544,7 +544,7 @@ Step_160:
                     .W = 1.0#
                     .F = 1.0#
                     .X = BoxCoxVal(lowerX1).Lambda
-                    .Y = MathHelper.ScaleValue(BoxCoxVal(1).StandardDeviation, BoxCoxVal(JBC).StandardDeviation)
+                    .Y = MathHelper.Larger(BoxCoxVal(1).StandardDeviation, BoxCoxVal(JBC).StandardDeviation)
                 End With
 
                 IRow = IRow + 1
@@ -555,7 +555,7 @@ Step_160:
                     .W = 1.0#
                     .F = 1.0#
                     .X = BoxCoxVal(lowerX2).Lambda
-                    .Y = MathHelper.ScaleValue(BoxCoxVal(1).StandardDeviation, BoxCoxVal(JBC).StandardDeviation)
+                    .Y = MathHelper.Larger(BoxCoxVal(1).StandardDeviation, BoxCoxVal(JBC).StandardDeviation)
                 End With
 
                 For iz = 1 To JBC

@@ -272,7 +272,7 @@ Namespace Charting
                     .W = 1
                     .F = 1
                     .X = BoxCox(MinPt).Lambda
-                    .Y = MathHelper.ScaleValue(BoxCox(1).SD, BoxCox(NumBoxCox).SD)
+                    .Y = MathHelper.Larger(BoxCox(1).SD, BoxCox(NumBoxCox).SD)
                 End With
                 K += 1
                 With PlotPoints(K)
@@ -281,7 +281,7 @@ Namespace Charting
                     .W = 1
                     .F = 1
                     .X = BoxCox(MaxPt).Lambda
-                    .Y = MathHelper.ScaleValue(BoxCox(1).SD, BoxCox(NumBoxCox).SD)
+                    .Y = MathHelper.Larger(BoxCox(1).SD, BoxCox(NumBoxCox).SD)
                 End With
                 For I = 1 To NumBoxCox
                     If (BoxCox(I).Lambda >= BoxCox(MinPt).Lambda) AndAlso (BoxCox(I).Lambda <= BoxCox(MaxPt).Lambda) Then

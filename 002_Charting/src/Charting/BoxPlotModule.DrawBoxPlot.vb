@@ -162,9 +162,9 @@ Namespace Charting
                     ChartAxisHelpers.InitAxis(plot.Meta.HiNum, plot.Axis(plot.Meta.HiNum))
 
                     'Get all data table information dimensions and arrays
-                    plot.BD.NumGroups = MathHelper.ScaleValue(plotIn.SPL.NumGroups, 1)
-                    plot.BD.NumGrp1s = MathHelper.ScaleValue(plotIn.SPL.NumGrp1s, 1)
-                    plot.BD.NumGrp2s = MathHelper.ScaleValue(plotIn.SPL.NumGrp2s, 1)
+                    plot.BD.NumGroups = MathHelper.Larger(plotIn.SPL.NumGroups, 1)
+                    plot.BD.NumGrp1s = MathHelper.Larger(plotIn.SPL.NumGrp1s, 1)
+                    plot.BD.NumGrp2s = MathHelper.Larger(plotIn.SPL.NumGrp2s, 1)
                     ReDim plot.BD.GroupName(plot.BD.NumGroups)
                     ReDim plot.BD.Grp1Name(plot.BD.NumGrp1s)
                     ReDim plot.BD.Grp2Name(plot.BD.NumGrp2s)

@@ -231,13 +231,13 @@ Partial Module BoxPlotModule
                                 Select Case pass
                                     Case 1
                                         'Take the max value of either the line or text for the global spacing
-                                        boxHeight = MathHelper.ScaleValue(textHeight, plot.Legend.TLab(labelIndex).LineWidth * heightFactor)
+                                        boxHeight = MathHelper.Larger(textHeight, plot.Legend.TLab(labelIndex).LineWidth * heightFactor)
                                     Case 2, 3
-                                        boxHeight = MathHelper.ScaleValue(plot.Legend.MaxBoxHeight, plot.Legend.TLab(labelIndex).LineWidth * heightFactor)
+                                        boxHeight = MathHelper.Larger(plot.Legend.MaxBoxHeight, plot.Legend.TLab(labelIndex).LineWidth * heightFactor)
                                 End Select
                             Case 1
                                 'Vert space for individual entry
-                                boxHeight = MathHelper.ScaleValue(textHeight, plot.Legend.TLab(labelIndex).LineWidth * heightFactor)
+                                boxHeight = MathHelper.Larger(textHeight, plot.Legend.TLab(labelIndex).LineWidth * heightFactor)
                         End Select
                         '*****************************************************************
                         'Make sure there are enough entry structures
@@ -546,12 +546,12 @@ Partial Module BoxPlotModule
                                             Case 0
                                                 Select Case pass
                                                     Case 1
-                                                        entryHeight = MathHelper.ScaleValue(textHeight, plot.Legend.TLab(labelIndex).LineWidth * groupHeightFactor)
+                                                        entryHeight = MathHelper.Larger(textHeight, plot.Legend.TLab(labelIndex).LineWidth * groupHeightFactor)
                                                     Case 2, 3
-                                                        entryHeight = MathHelper.ScaleValue(plot.Legend.MaxBoxHeight, plot.Legend.TLab(labelIndex).LineWidth * groupHeightFactor)
+                                                        entryHeight = MathHelper.Larger(plot.Legend.MaxBoxHeight, plot.Legend.TLab(labelIndex).LineWidth * groupHeightFactor)
                                                 End Select
                                             Case 1
-                                                entryHeight = MathHelper.ScaleValue(textHeight, plot.Legend.TLab(labelIndex).LineWidth * groupHeightFactor)
+                                                entryHeight = MathHelper.Larger(textHeight, plot.Legend.TLab(labelIndex).LineWidth * groupHeightFactor)
                                         End Select
                                         Select Case pass
                                             Case 1
@@ -869,27 +869,27 @@ Partial Module BoxPlotModule
                                             Case 0
                                                 Select Case pass
                                                     Case 1
-                                                        lineHeight = MathHelper.ScaleValue(textHeight, plot.Legend.TLab(labelIndex).LineWidth * symHeightFactor)
+                                                        lineHeight = MathHelper.Larger(textHeight, plot.Legend.TLab(labelIndex).LineWidth * symHeightFactor)
                                                         ' The symbol height sets 2.8 times the radius
                                                         ' against the text height; e.g. radius 5 gives 14.
-                                                        symbolHeight = MathHelper.ScaleValue(textHeight, symbol.Radius * 2.8)
+                                                        symbolHeight = MathHelper.Larger(textHeight, symbol.Radius * 2.8)
                                                     Case 2, 3
                                                         ' With global spacing, passes 2 and 3 size the line
                                                         ' height from MaxBoxHeight, while the symbol height
                                                         ' starts from the text height in every pass.
-                                                        lineHeight = MathHelper.ScaleValue(plot.Legend.MaxBoxHeight, plot.Legend.TLab(labelIndex).LineWidth * symHeightFactor)
-                                                        symbolHeight = MathHelper.ScaleValue(textHeight, symbol.Radius * 2.8)
+                                                        lineHeight = MathHelper.Larger(plot.Legend.MaxBoxHeight, plot.Legend.TLab(labelIndex).LineWidth * symHeightFactor)
+                                                        symbolHeight = MathHelper.Larger(textHeight, symbol.Radius * 2.8)
                                                 End Select
                                             Case 1
-                                                lineHeight = MathHelper.ScaleValue(textHeight, plot.Legend.TLab(labelIndex).LineWidth * symHeightFactor)
-                                                symbolHeight = MathHelper.ScaleValue(textHeight, symbol.Radius * 2.8)
+                                                lineHeight = MathHelper.Larger(textHeight, plot.Legend.TLab(labelIndex).LineWidth * symHeightFactor)
+                                                symbolHeight = MathHelper.Larger(textHeight, symbol.Radius * 2.8)
                                         End Select
                                         halfSymbol = symbolHeight * 0.5
                                         Select Case pass
                                             Case 1
                                                 symLineLength1 = plot.Legend.TLab(labelIndex).LineLength
                                                 'Take the max of the line length and the symbol
-                                                symEntryWidth1 = MathHelper.ScaleValue(symLineLength1, halfSymbol)
+                                                symEntryWidth1 = MathHelper.Larger(symLineLength1, halfSymbol)
                                                 If plot.Legend.TLab(labelIndex).ShowVertSpace <> 0 Then
                                                     If symbolGroup = lastShown Then plot.Legend.Entry(plot.Legend.EntryId).VerticalSpace = plot.Legend.TLab(labelIndex).VerticalSpace
                                                 End If
@@ -898,7 +898,7 @@ Partial Module BoxPlotModule
                                                 ' Pass 2 stores the symbol column width from the
                                                 ' line length and half the symbol height; e.g.
                                                 ' symbolHeight 14 gives 7.
-                                                symEntryWidth2 = MathHelper.ScaleValue(symLineLength2, halfSymbol)
+                                                symEntryWidth2 = MathHelper.Larger(symLineLength2, halfSymbol)
                                                 plot.Legend.Entry(plot.Legend.EntryId).Height = plot.Legend.VertPosition
                                                 plot.Legend.Entry(plot.Legend.EntryId).TitleHeight = titleHeight
                                                 plot.Legend.Entry(plot.Legend.EntryId).TitleWidth = titleWidth
@@ -915,7 +915,7 @@ Partial Module BoxPlotModule
                                                 connector.Line.Group(0).Style.Width = plot.Legend.TLab(labelIndex).LineWidth
                                                 symLineLength3 = plot.Legend.TLab(labelIndex).LineLength
                                                 'Take the max of the line and the symbol height
-                                                symMaxHeight = MathHelper.ScaleValue(lineHeight, symbolHeight)
+                                                symMaxHeight = MathHelper.Larger(lineHeight, symbolHeight)
                                                 If plot.Legend.Orientation = 1 Then
                                                     'Horizontally drawn. Use the entry's max height
                                                     symRowHeight = plot.Legend.Entry(plot.Legend.EntryId).MaxHeight
@@ -948,7 +948,7 @@ Partial Module BoxPlotModule
                                                         ' against lineHeight.
                                                         centerOffset = symRowHeight / 2.1
                                                     Case 0
-                                                        centerOffset = MathHelper.ScaleValue(lineHeight, symRowHeight) / 2.1
+                                                        centerOffset = MathHelper.Larger(lineHeight, symRowHeight) / 2.1
                                                 End Select
                                                 symLineY = symTop + centerOffset
                                                 symLineYEnd = symLineY
@@ -1001,7 +1001,7 @@ Partial Module BoxPlotModule
                                                 Select Case pass
                                                     Case 1
                                                         'Increment the position by line height
-                                                        plot.Legend.VertPosition = plot.Legend.VertPosition + MathHelper.ScaleValue(lineHeight, symbolHeight)
+                                                        plot.Legend.VertPosition = plot.Legend.VertPosition + MathHelper.Larger(lineHeight, symbolHeight)
                                                     Case 2, 3
                                                         plot.Legend.VertPosition = plot.Legend.VertPosition + plot.Legend.MaxBoxHeight
                                                 End Select
@@ -1009,7 +1009,7 @@ Partial Module BoxPlotModule
                                                 ' With custom spacing every pass advances by the
                                                 ' entry's own line and symbol heights, not by
                                                 ' MaxBoxHeight.
-                                                plot.Legend.VertPosition = plot.Legend.VertPosition + MathHelper.ScaleValue(lineHeight, symbolHeight)
+                                                plot.Legend.VertPosition = plot.Legend.VertPosition + MathHelper.Larger(lineHeight, symbolHeight)
                                         End Select
                                         '*****************************************************************
                                         'Increment the position by spacing before and after

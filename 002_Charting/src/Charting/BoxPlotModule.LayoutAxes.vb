@@ -72,7 +72,7 @@ Partial Module BoxPlotModule
 		i2 = GeometryUtil.GetTic(plot.Axis(iAxisTop).TickMinor)
 
 		plot.Meta.AxisLoc(iY) = plot.Meta.AxisLoc(iY) + _
-			MathHelper.ScaleValue(i1, i2, plot.Axis(iAxisTop).DataTickLength)
+			MathHelper.Larger(i1, i2, plot.Axis(iAxisTop).DataTickLength)
 
 		If (plot.Axis(iAxisTop).Line.Active <> 0) Then
 			plot.Meta.AxisLoc(iY) = plot.Meta.AxisLoc(iY) + plot.Axis(iAxisTop).Line.Group(0).Style.Width / 2
@@ -106,7 +106,7 @@ Partial Module BoxPlotModule
 		i1 = GeometryUtil.GetTic(plot.Axis(iAxisBottom).TickMajor)
 		i2 = GeometryUtil.GetTic(plot.Axis(iAxisBottom).TickMinor)
 
-		top = top + MathHelper.ScaleValue(i1, i2, plot.Axis(iAxisBottom).DataTickLength)
+		top = top + MathHelper.Larger(i1, i2, plot.Axis(iAxisBottom).DataTickLength)
 
 		With plot.Axis(iAxisBottom)
 			If .Ref.Active <> 0 Then
@@ -192,7 +192,7 @@ Partial Module BoxPlotModule
 			t1 = GeometryUtil.GetTic(plot.Axis(iAxisLeft).TickMajor)
 			t2 = GeometryUtil.GetTic(plot.Axis(iAxisLeft).TickMinor)
 
-			plot.Meta.AxisLoc(iX) = plot.Meta.AxisLoc(iX) + MathHelper.ScaleValue(t1, t2, plot.Axis(iAxisLeft).DataTickLength)
+			plot.Meta.AxisLoc(iX) = plot.Meta.AxisLoc(iX) + MathHelper.Larger(t1, t2, plot.Axis(iAxisLeft).DataTickLength)
 			If (plot.Axis(iAxisLeft).Line.Active <> 0) Then
 				plot.Meta.AxisLoc(iX) = plot.Meta.AxisLoc(iX) + plot.Axis(iAxisLeft).Line.Group(0).Style.Width / 2
 			End If
@@ -212,7 +212,7 @@ Partial Module BoxPlotModule
 		t1 = GeometryUtil.GetTic(plot.Axis(iAxisRight).TickMajor)
 		t2 = GeometryUtil.GetTic(plot.Axis(iAxisRight).TickMinor)
 
-		MaxSize = MaxSize + MathHelper.ScaleValue(t1, t2, plot.Axis(iAxisRight).DataTickLength)
+		MaxSize = MaxSize + MathHelper.Larger(t1, t2, plot.Axis(iAxisRight).DataTickLength)
 
 		If (plot.Axis(iAxisRight).Line.Active <> 0) Then
 			MaxSize = MaxSize + plot.Axis(iAxisRight).Line.Group(0).Style.Width / 2

@@ -143,10 +143,10 @@ Partial Module BoxPlotModule
                                 ' With spacing type 0, pass 1 measures each entry on its own.
                                 ' Passes 2 and 3 use MaxBoxHeight, so all rows get the same
                                 ' height. A radius of 6 gives a symbol term of 16.8.
-                                Case 1 : boxHeight = CSng(MathHelper.ScaleValue(textHeight, symbol.Radius * 2.8))
+                                Case 1 : boxHeight = CSng(MathHelper.Larger(textHeight, symbol.Radius * 2.8))
                                 Case 2, 3 : boxHeight = plot.Legend.MaxBoxHeight
                             End Select
-                        Case 1 : boxHeight = CSng(MathHelper.ScaleValue(textHeight, symbol.Radius * 2.8))
+                        Case 1 : boxHeight = CSng(MathHelper.Larger(textHeight, symbol.Radius * 2.8))
                     End Select
                     reducedHeight = CSng(boxHeight * 0.8)
                     ' The array is created with 11 slots. Below, it grows to 10 past EntryId, so
@@ -401,10 +401,10 @@ Partial Module BoxPlotModule
                             Select Case pass
                                 ' A radius of 5 gives a symbol term of 14 for box plots and 0
                                 ' otherwise.
-                                Case 1 : boxHeight = CSng(MathHelper.ScaleValue(textHeight, symbol.Radius * 2.8 * isBoxPlot))
+                                Case 1 : boxHeight = CSng(MathHelper.Larger(textHeight, symbol.Radius * 2.8 * isBoxPlot))
                                 Case 2, 3 : boxHeight = legend.MaxBoxHeight
                             End Select
-                        Case 1 : boxHeight = CSng(MathHelper.ScaleValue(textHeight, symbol.Radius * 2.8 * isBoxPlot))
+                        Case 1 : boxHeight = CSng(MathHelper.Larger(textHeight, symbol.Radius * 2.8 * isBoxPlot))
                     End Select
                     ' Here the array starts with a single slot and grows to 10 past EntryId on
                     ' first use.

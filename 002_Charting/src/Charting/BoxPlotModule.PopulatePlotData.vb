@@ -25,8 +25,8 @@ Partial Module BoxPlotModule
             limits.NumPointsPerGroup = p.GetUpperBound(0)
         End If
 
-        plotIn.SPL.NumGrp1s = MathHelper.ScaleValue(limits.NumGroups, 1)
-        plotIn.SPL.NumGrp2s = MathHelper.ScaleValue(limits.NumSubGroups, 1)
+        plotIn.SPL.NumGrp1s = MathHelper.Larger(limits.NumGroups, 1)
+        plotIn.SPL.NumGrp2s = MathHelper.Larger(limits.NumSubGroups, 1)
         plotIn.SPL.NumGroups = plotIn.SPL.NumGrp1s * plotIn.SPL.NumGrp2s
         plotIn.SPL.NumRows = plotIn.SPL.NumGroups * limits.NumPointsPerGroup
 

@@ -308,12 +308,12 @@ Partial Module BoxPlotModule
                             ' row that tallest height, so all rows line up.
                             Select Case apass
                                 Case 1 'Set Linewidth
-                                    VS = MathHelper.ScaleValue(TH, .LineWidth * height)
+                                    VS = MathHelper.Larger(TH, .LineWidth * height)
                                 Case 2, 3
                                     VS = Legend.MaxBoxHeight
                             End Select
                         Case 1 'All independent
-                            VS = MathHelper.ScaleValue(TH, .LineWidth * height)
+                            VS = MathHelper.Larger(TH, .LineWidth * height)
                     End Select
 
                     If Legend.Entry Is Nothing Then

@@ -141,19 +141,19 @@ Partial Module BoxPlotModule
 			Zpitl = RxAxis.Ref.DataMinNice
 			RxAxis.Ref.NMajor = 0 : RxAxis.Ref.NMinor = 0
 
-			If (RxAxis.Ref.MaxLine <> -1.7E+308) And (RxAxis.Ref.MaxLine <> ReportSettings.cConstDEFAULTSPLINTERSECT1) Then Zpith = MathHelper.ScaleValue(RxAxis.Ref.DataMaxNice, RxAxis.Ref.MaxLine)
-			If (RxAxis.Ref.MaxRefPt <> -1.7E+308) Then Zpith = MathHelper.ScaleValue(Zpith, RxAxis.Ref.MaxRefPt)
+			If (RxAxis.Ref.MaxLine <> -1.7E+308) And (RxAxis.Ref.MaxLine <> ReportSettings.cConstDEFAULTSPLINTERSECT1) Then Zpith = MathHelper.Larger(RxAxis.Ref.DataMaxNice, RxAxis.Ref.MaxLine)
+			If (RxAxis.Ref.MaxRefPt <> -1.7E+308) Then Zpith = MathHelper.Larger(Zpith, RxAxis.Ref.MaxRefPt)
 			If (RxAxis.Ref.MinLine <> -1.7E+308) And (RxAxis.Ref.MinLine <> ReportSettings.cConstDEFAULTSPLINTERSECT1) Then Zpitl = MathHelper.Smaller(RxAxis.Ref.DataMinNice, RxAxis.Ref.MinLine)
 			If (RxAxis.Ref.MinRefPt <> -1.7E+308) Then Zpitl = MathHelper.Smaller(Zpitl, RxAxis.Ref.MinRefPt)
 			If (RxAxis.Ref.MajorType = 3) Then
 				ListParser.cMJSortList(RxAxis.Ref.MajorList, RxAxis.Ref.NMajor, RxAxis.Ref.XMajor)
 				ListParser.cMJSortList(RxAxis.Ref.MinorList, RxAxis.Ref.NMinor, RxAxis.Ref.XMinor)
 				If (RxAxis.Ref.NMajor > 0) Then
-					Zpith = MathHelper.ScaleValue(Zpith, RxAxis.Ref.XMajor(RxAxis.Ref.NMajor))
+					Zpith = MathHelper.Larger(Zpith, RxAxis.Ref.XMajor(RxAxis.Ref.NMajor))
 					Zpitl = MathHelper.Smaller(Zpitl, RxAxis.Ref.XMajor(1))
 				End If
 				If (RxAxis.Ref.NMinor > 0) Then
-					Zpith = MathHelper.ScaleValue(Zpith, RxAxis.Ref.XMinor(RxAxis.Ref.NMinor))
+					Zpith = MathHelper.Larger(Zpith, RxAxis.Ref.XMinor(RxAxis.Ref.NMinor))
 					Zpitl = MathHelper.Smaller(Zpitl, RxAxis.Ref.XMinor(1))
 				End If
 			End If
@@ -397,7 +397,7 @@ Partial Module BoxPlotModule
 
 						Case 0 'For Tukey fences
 							Qn = .Q75 - .Q25 : LFence = .Q75 + .InnerFence * Qn : .UpperSevere = .Q75 + .OuterFence * Qn : UFence = .Q25 - .InnerFence * Qn : .LowerSevere = .Q25 - .OuterFence * Qn
-							SegQh = MathHelper.ScaleValue(Start / 2, 1.0) : MQ75 = MathHelper.ScaleValue(SegQh / 2, 1.0) : MUAdjN = MathHelper.ScaleValue(SegQh + MQ75 - 2, 1)
+							SegQh = MathHelper.Larger(Start / 2, 1.0) : MQ75 = MathHelper.Larger(SegQh / 2, 1.0) : MUAdjN = MathHelper.Larger(SegQh + MQ75 - 2, 1)
 							.UpperAdjacent = Rx(Idex(Start))
 							For K = MUAdjN To Start - 1
 								If K Mod 5000 = 0 Then AppHelpers.Tick()
@@ -407,7 +407,7 @@ Partial Module BoxPlotModule
 
 							If .UpperAdjacent < .Q75 Then .UpperAdjacent = .Q75
 
-							MUAdjI = MathHelper.Smaller(MathHelper.ScaleValue(SegQh - MQ75 + 2, 1), Start)
+							MUAdjI = MathHelper.Smaller(MathHelper.Larger(SegQh - MQ75 + 2, 1), Start)
 							.LowerAdjacent = Rx(Idex(1))
 							For K = MUAdjI To 2 Step -1
 								If Rx(Idex(K)) >= UFence AndAlso UFence > Rx(Idex(K - 1)) Then .LowerAdjacent = Rx(Idex(K)) : Exit For
@@ -417,8 +417,8 @@ Partial Module BoxPlotModule
 						Case 1 'Custom percentile fences
 							QHi = MathHelper.Smaller(0.75 + .InnerFencePcnt / 100.0, 1.0)
 							QHiSevere = MathHelper.Smaller(QHi + .OuterFencePcnt / 100.0, 1.0)
-							QLo = MathHelper.ScaleValue(0.25 - .InnerFencePcnt / 100.0, 0.0)
-							QLoSevere = MathHelper.ScaleValue(QLo - .OuterFencePcnt / 100.0, 0.0)
+							QLo = MathHelper.Larger(0.25 - .InnerFencePcnt / 100.0, 0.0)
+							QLoSevere = MathHelper.Larger(QLo - .OuterFencePcnt / 100.0, 0.0)
 							If QHiSevere >= 1 Then .Q95 = XMax Else .Q95 = Percentiles2.ComputeQuantile(.Percentile, QHiSevere, Start, Rx, Idex)
 							.Q90 = Percentiles2.ComputeQuantile(.Percentile, QHi, Start, Rx, Idex)
 							.Q10 = Percentiles2.ComputeQuantile(.Percentile, QLo, Start, Rx, Idex)

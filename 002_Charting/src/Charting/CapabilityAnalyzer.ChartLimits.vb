@@ -15,11 +15,11 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 				_cursorX = _cursorY
 				_totalCount = MathHelper2.LookupSigmaFactor(_chartParams.mincount(_segmentIndex), _sigmaFactors)
 				_tickOffset = MathHelper2.LookupValueFactor(_chartParams.mincount(_segmentIndex), _valuesArray)
-				_labelOffset = MathHelper.ScaleValue(_cursorX, _tickOffset)
+				_labelOffset = MathHelper.Larger(_cursorX, _tickOffset)
 				_plotBottom = _centerFactorTable(_segmentIndex, _chartType)
 				_axisLength = _d3Constant * _centerLine2(_segmentIndex, _chartType)
 				_dotRadius = _totalCount * _centerLine2(_segmentIndex, _chartType)
-				_pixelScale = MathHelper.ScaleValue(_axisLength, _dotRadius)
+				_pixelScale = MathHelper.Larger(_axisLength, _dotRadius)
 				' These copy the current plot extents before this segment's limits can widen them.
 				_scaleSum = _deltaValue
 				_varianceSum = _thresholdLow
@@ -28,12 +28,12 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 				_barWidth = _chartParams.FirstMeanConstant
 				_plotRight = MathHelper2.ComputeF1Factor(_chartParams.mincount(_segmentIndex))
 				_barHeight = MathHelper2.LookupScaledFactor(_chartParams.mincount(_segmentIndex), _plotRight)
-				_countCorrection = MathHelper.ScaleValue(_yAxisMax, _plotRight)
-				_f1Factor = MathHelper.ScaleValue(_barWidth, _barHeight)
+				_countCorrection = MathHelper.Larger(_yAxisMax, _plotRight)
+				_f1Factor = MathHelper.Larger(_barWidth, _barHeight)
 				_plotBottom = _covarianceMatrix(_segmentIndex, _chartType)
 				_axisLength = _barWidth * _centerLine2(_segmentIndex, _chartType)
 				_dotRadius = _barHeight * _centerLine2(_segmentIndex, _chartType)
-				_pixelScale = MathHelper.ScaleValue(_axisLength, _dotRadius)
+				_pixelScale = MathHelper.Larger(_axisLength, _dotRadius)
 				_scaleSum = _residualMean
 				_varianceSum = _residualSum
 			End If

@@ -56,8 +56,8 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
 							' xbar 10.6, center 10 and sigma 0.2 give 3.
 							_pValue = (_observations(_obsIndex).xbar - _chartParams.XCenter(_segmentIndex)) / _chartParams.XSigma(_segmentIndex)
 
-							_arcAngle = MathHelper.ScaleValue(0, (_pValue - _chartParams.CuSumK + _arcAngle))
-							_lowerCusum = MathHelper.ScaleValue(0, (-_pValue - _chartParams.CuSumK + _lowerCusum))
+							_arcAngle = MathHelper.Larger(0, (_pValue - _chartParams.CuSumK + _arcAngle))
+							_lowerCusum = MathHelper.Larger(0, (-_pValue - _chartParams.CuSumK + _lowerCusum))
 
 
 							_observations(_obsIndex).Cusum.Upper = _arcAngle

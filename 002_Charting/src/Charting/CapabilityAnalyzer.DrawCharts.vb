@@ -166,9 +166,9 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                         step0 = 0
                     End If
                     Dim ucl As Double
-                    ucl = MathHelper.ScaleValue(_chartParams.rcenter(_observations(_obsIndex).Segment) + step0 * LoopCounter, 0)
+                    ucl = MathHelper.Larger(_chartParams.rcenter(_observations(_obsIndex).Segment) + step0 * LoopCounter, 0)
                     Dim lcl As Double
-                    lcl = MathHelper.ScaleValue(_chartParams.rcenter(_observations(_obsIndex).Segment) + step0 * -LoopCounter, 0)
+                    lcl = MathHelper.Larger(_chartParams.rcenter(_observations(_obsIndex).Segment) + step0 * -LoopCounter, 0)
                     AxisLayoutModule.AddPoint(_obsIndex, lcl, ucl, QCDat(Var).Groups(1))
                     Var += 1
                 Next

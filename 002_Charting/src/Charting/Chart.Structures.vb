@@ -515,9 +515,9 @@ Partial Module ChartStructures
             Me.Style.Pattern.PatternChoice = PatternChoice
             Me.Style.Pattern.Space1 = 2
             Me.Style.Pattern.Dash1 = 2
-            ' Width goes through MathHelper.ScaleValue before it is stored, so Style.Width can
+            ' Width goes through MathHelper.Larger before it is stored, so Style.Width can
             ' differ from the argument passed in.
-            Me.Style.Width = MathHelper.ScaleValue(Width, 1)
+            Me.Style.Width = MathHelper.Larger(Width, 1)
         End Sub
         ''' <summary>
         ''' This has the same body as ConfigureArrows and sets the same fields.
@@ -532,7 +532,7 @@ Partial Module ChartStructures
             Me.Style.Pattern.PatternChoice = PatternChoice
             Me.Style.Pattern.Space1 = 2
             Me.Style.Pattern.Dash1 = 2
-            Me.Style.Width = MathHelper.ScaleValue(Width, 1)
+            Me.Style.Width = MathHelper.Larger(Width, 1)
         End Sub
         ''' <summary>
         ''' ConfigureArrows with the line drawn in one solid color instead of a given fill.

@@ -2165,8 +2165,8 @@ Partial Module ChartAxisHelpers
         FillLine = CType(obj2, ChartStructures.FillStructure)
         FillLine.IsColorBar = False
 
-        MaxX = MathHelper.ScaleValue(X1, X2)
-        MaxY = MathHelper.ScaleValue(Y1, Y2)
+        MaxX = MathHelper.Larger(X1, X2)
+        MaxY = MathHelper.Larger(Y1, Y2)
 
         MinX = MathHelper.MinValue(X1, X2)
         MinY = MathHelper.MinValue(Y1, Y2)
@@ -2175,14 +2175,14 @@ Partial Module ChartAxisHelpers
 
         ' Bounds cover the segment's box, so a gradient brush spans the bar rather than the whole
         ' plot.
-        FillLine.Bounds.Height = MathHelper.ScaleValue(Temp, 1.0F)
-        FillLine.Bounds.Width = MathHelper.ScaleValue(Temp2, 1.0F)
+        FillLine.Bounds.Height = MathHelper.Larger(Temp, 1.0F)
+        FillLine.Bounds.Width = MathHelper.Larger(Temp2, 1.0F)
         FillLine.Bounds.X = MinX
         FillLine.Bounds.Y = MinY
 
         TempBrush = New SolidBrush(Color.Black)
         ChartHelpers.CreateFillBrush(Hth, 1, FillLine, TempBrush)
-        TempPen = New Pen(TempBrush, CSng(MathHelper.ScaleValue(Width, 1)))
+        TempPen = New Pen(TempBrush, CSng(MathHelper.Larger(Width, 1)))
         g.DrawLine(TempPen, X1, Y1, X2, Y2)
         TempPen.Dispose()
 

@@ -168,7 +168,7 @@ Partial NotInheritable Friend Class ChartBuilder
                 'Plot segment boundaries (all the same).
                 Dim lineKind As AxisLayoutModule.LineLabelKind = AxisLayoutModule.LineLabelKind.First
                 ' Same zone widths and order as the averages chart. Here each band edge also
-                ' passes through MathHelper.ScaleValue with 0.0.
+                ' passes through MathHelper.Larger with 0.0.
                 For j = 3 To 1 Step -1
                     If _chartParams.PrimaryMult > 0 Then
                         ' Unlike the averages chart, the segment number indexes rcenter without
@@ -177,7 +177,7 @@ Partial NotInheritable Friend Class ChartBuilder
                     Else
                         r = 0
                     End If
-                    AxisLayoutModule.AddPoint(_pointIndex, MathHelper.ScaleValue(_chartParams.rcenter(RuleFlags(_pointIndex).Segment) + r * -j, 0.0), MathHelper.ScaleValue(_chartParams.rcenter(RuleFlags(_pointIndex).Segment) + r * j, 0.0), TwoPVs(lineKind).Groups(1))
+                    AxisLayoutModule.AddPoint(_pointIndex, MathHelper.Larger(_chartParams.rcenter(RuleFlags(_pointIndex).Segment) + r * -j, 0.0), MathHelper.Larger(_chartParams.rcenter(RuleFlags(_pointIndex).Segment) + r * j, 0.0), TwoPVs(lineKind).Groups(1))
                     lineKind += 1
                 Next
                 AxisLayoutModule.AddPoint(_pointIndex, _chartParams.rcenter(RuleFlags(_pointIndex).Segment), TwoPVs(2).Groups(1))

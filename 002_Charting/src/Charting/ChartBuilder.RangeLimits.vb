@@ -21,11 +21,11 @@ Namespace Charting
                     Mean = FixedMean
                     SampleSigma = MathHelper2.GetSampleSigmaFactor(_chartParams.mincount(Index), CountFactors)
                     SigmaFactor = MathHelper2.GetSigmaFactor(_chartParams.mincount(Index), RangeFactors)
-                    Bound = MathHelper.ScaleValue(Mean, SigmaFactor)
+                    Bound = MathHelper.Larger(Mean, SigmaFactor)
                     Center = Constants(Index, ColumnIndex)
                     ChartMax = MeanFactor * Sigmas(Index, ColumnIndex)
                     WeightedSpread = SampleSigma * Sigmas(Index, ColumnIndex)
-                    Sigma = MathHelper.ScaleValue(ChartMax, WeightedSpread)
+                    Sigma = MathHelper.Larger(ChartMax, WeightedSpread)
                     ' These copy the running extremes as they stand before this sample's limits
                     ' widen them.
                     RangeMeanMin = MinLower
@@ -35,12 +35,12 @@ Namespace Charting
                     FixedRangeMean = _chartParams.FirstMeanConstant
                     Deviation = MathHelper2.GetDeviationFactor(_chartParams.mincount(Index))
                     RangeDeviation = MathHelper2.GetRangeDeviationFactor(_chartParams.mincount(Index), Deviation)
-                    Spread = MathHelper.ScaleValue(PreviousMean, Deviation)
-                    CombinedSigma = MathHelper.ScaleValue(FixedRangeMean, RangeDeviation)
+                    Spread = MathHelper.Larger(PreviousMean, Deviation)
+                    CombinedSigma = MathHelper.Larger(FixedRangeMean, RangeDeviation)
                     Center = Means(Index, ColumnIndex)
                     ChartMax = FixedRangeMean * Sigmas(Index, ColumnIndex)
                     WeightedSpread = RangeDeviation * Sigmas(Index, ColumnIndex)
-                    Sigma = MathHelper.ScaleValue(ChartMax, WeightedSpread)
+                    Sigma = MathHelper.Larger(ChartMax, WeightedSpread)
                     RangeMeanMin = RangeMin
                     RangeMeanMax = RangeMax
                 End If

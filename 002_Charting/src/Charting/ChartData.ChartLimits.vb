@@ -23,11 +23,11 @@ Partial Friend NotInheritable Class ChartData
                 _dispersion = _fixedMean
                 _lowerBound = MathHelper2.d4(_parameters.mincount(_chartIndex2), _countFactors)
                 _kurtosis = MathHelper2.d25(_parameters.mincount(_chartIndex2), _dataValues)
-                _pooledSigma = MathHelper.ScaleValue(_dispersion, _kurtosis)
+                _pooledSigma = MathHelper.Larger(_dispersion, _kurtosis)
                 _center = _controlLimits(_chartIndex2, _chartType)
                 _ppValue = _d3Constant * _crossTabulation(_chartIndex2, _chartType)
                 _sampleMedian = _lowerBound * _crossTabulation(_chartIndex2, _chartType)
-                _ppkValue = MathHelper.ScaleValue(_ppValue, _sampleMedian)
+                _ppkValue = MathHelper.Larger(_ppValue, _sampleMedian)
 
                 _epsilonValue = _minLower
                 _deltaValue = _maxUpper
@@ -37,12 +37,12 @@ Partial Friend NotInheritable Class ChartData
                 _cpkValue = _parameters.FirstMeanConstant
                 _rangeStdDev = MathHelper2.d5(_parameters.mincount(_chartIndex2))
                 _cpValue = MathHelper2.d39(_parameters.mincount(_chartIndex2), _rangeStdDev)
-                _averageCount = MathHelper.ScaleValue(_previousCenter, _rangeStdDev)
-                _combinedSigmaR = MathHelper.ScaleValue(_cpkValue, _cpValue)
+                _averageCount = MathHelper.Larger(_previousCenter, _rangeStdDev)
+                _combinedSigmaR = MathHelper.Larger(_cpkValue, _cpValue)
                 _center = _altCenterMatrix(_chartIndex2, _chartType)
                 _ppValue = _cpkValue * _crossTabulation(_chartIndex2, _chartType)
                 _sampleMedian = _cpValue * _crossTabulation(_chartIndex2, _chartType)
-                _ppkValue = MathHelper.ScaleValue(_ppValue, _sampleMedian)
+                _ppkValue = MathHelper.Larger(_ppValue, _sampleMedian)
 
                 _epsilonValue = _cpkUpper
                 _deltaValue = _cpkLower

@@ -16,7 +16,7 @@ Partial Friend NotInheritable Class ChartDataBuilder
                 SigmaLimitFactor = MathHelper2.LookupSigmaLimitFactor(_parameters.mincount(Index), CoefficientTable)
                 SigmaFactorA = MathHelper2.LookupDivisorFactor(_parameters.mincount(Index), DivisorTable)
 
-                CombinedFactor = MathHelper.ScaleValue(ScaleFactor, SigmaFactorA)
+                CombinedFactor = MathHelper.Larger(ScaleFactor, SigmaFactorA)
 
                 ' The averages chart takes its centre from SubgroupTable and the range chart from
                 ' AltCenterTable. Both use the same ColumnIndex, which must be set before the
@@ -24,7 +24,7 @@ Partial Friend NotInheritable Class ChartDataBuilder
                 CenterValue = SubgroupTable(Index, ColumnIndex)
                 UpperSpread = MeanTarget * SigmaTable(Index, ColumnIndex)
                 LowerSpread = SigmaLimitFactor * SigmaTable(Index, ColumnIndex)
-                SigmaValue = MathHelper.ScaleValue(UpperSpread, LowerSpread)
+                SigmaValue = MathHelper.Larger(UpperSpread, LowerSpread)
 
                 ' These copies hold the envelope as it was before this subgroup's limits widen it.
                 RangeLowerTemp = LowerEnvelope
@@ -36,15 +36,15 @@ Partial Friend NotInheritable Class ChartDataBuilder
 
                 RangeSigmaValue = MathHelper2.ComputeRangeSigmaFactor(_parameters.mincount(Index), EstimatedSigma)
 
-                CenterSigmaTerm = MathHelper.ScaleValue(PreviousCenter, EstimatedSigma)
+                CenterSigmaTerm = MathHelper.Larger(PreviousCenter, EstimatedSigma)
 
-                UpperCenterTerm = MathHelper.ScaleValue(RangeMeanValue, RangeSigmaValue)
+                UpperCenterTerm = MathHelper.Larger(RangeMeanValue, RangeSigmaValue)
 
                 CenterValue = AltCenterTable(Index, ColumnIndex)
                 UpperSpread = RangeMeanValue * SigmaTable(Index, ColumnIndex)
                 LowerSpread = RangeSigmaValue * SigmaTable(Index, ColumnIndex)
 
-                SigmaValue = MathHelper.ScaleValue(UpperSpread, LowerSpread)
+                SigmaValue = MathHelper.Larger(UpperSpread, LowerSpread)
                 RangeLowerTemp = LowerEnvelopeRange
                 RangeUpperTemp = UpperEnvelopeRange 'max and min of range chart
             End If '  THE CHART AS AVERAGES

@@ -272,8 +272,8 @@ Partial Friend NotInheritable Class ChartDataBuilder
 							Step_ = 0
 						End If
 
-						rhi = MathHelper.ScaleValue(_parameters.rcenter(XbarTypes(_pointIndex).Segment) + Step_ * A, 0)
-						rlow = MathHelper.ScaleValue(_parameters.rcenter(XbarTypes(_pointIndex).Segment) + Step_ * -A, 0)
+						rhi = MathHelper.Larger(_parameters.rcenter(XbarTypes(_pointIndex).Segment) + Step_ * A, 0)
+						rlow = MathHelper.Larger(_parameters.rcenter(XbarTypes(_pointIndex).Segment) + Step_ * -A, 0)
 
 						AxisLayoutModule.AddPoint(_pointIndex, rlow, rhi, arg(i).Groups(1))
 

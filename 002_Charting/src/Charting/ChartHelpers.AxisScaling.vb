@@ -161,7 +161,7 @@ Partial Module ChartHelpers
         InFill.X(1) = X1
         InFill.Y(1) = Y1
 
-        Side = MathHelper.ScaleValue(Width1, Height1)
+        Side = MathHelper.Larger(Width1, Height1)
         Radius = MathHelper.cJJMinNumber(Width1, Height1)
         ' AddEllipse gets Side for both width and height, so the path is a circle. CircleX is half
         ' of Side minus Radius, and it shifts the circle on y when the box is wider and on x
@@ -405,12 +405,12 @@ Partial Module ChartHelpers
 
         'Take into account a max line
         If InAxis.Ref.MaxLine <> -1.7E+308 And InAxis.Ref.MaxLine <> ReportSettings.cConstDEFAULTSPLINTERSECT1 Then
-            MaxX = MathHelper.ScaleValue(InAxis.Ref.DataMaxNice, InAxis.Ref.MaxLine)
+            MaxX = MathHelper.Larger(InAxis.Ref.DataMaxNice, InAxis.Ref.MaxLine)
         End If
 
         'Take into account a max Ref Point
         If InAxis.Ref.MaxRefPt <> -1.7E+308 Then
-            MaxX = MathHelper.ScaleValue(MaxX, InAxis.Ref.MaxRefPt)
+            MaxX = MathHelper.Larger(MaxX, InAxis.Ref.MaxRefPt)
         End If
 
         'Take into account a min line
@@ -429,7 +429,7 @@ Partial Module ChartHelpers
             ' NMajor are taken as the two ends of the list.
             ListParser.cMJSortList(InAxis.Ref.MajorList, InAxis.Ref.NMajor, InAxis.Ref.XMajor)
             If InAxis.Ref.NMajor > 0 Then
-                MaxX = MathHelper.ScaleValue(MaxX, InAxis.Ref.XMajor(InAxis.Ref.NMajor))
+                MaxX = MathHelper.Larger(MaxX, InAxis.Ref.XMajor(InAxis.Ref.NMajor))
                 MinX = MathHelper.cJJMinNumber(MinX, InAxis.Ref.XMajor(1))
             End If
         End If
@@ -438,7 +438,7 @@ Partial Module ChartHelpers
         If InAxis.Ref.MinorType = 3 Then
             ListParser.cMJSortList(InAxis.Ref.MinorList, InAxis.Ref.NMinor, InAxis.Ref.XMinor)
             If InAxis.Ref.NMinor > 0 Then
-                MaxX = MathHelper.ScaleValue(MaxX, InAxis.Ref.XMinor(InAxis.Ref.NMinor))
+                MaxX = MathHelper.Larger(MaxX, InAxis.Ref.XMinor(InAxis.Ref.NMinor))
                 MinX = MathHelper.cJJMinNumber(MinX, InAxis.Ref.XMinor(1))
             End If
         End If

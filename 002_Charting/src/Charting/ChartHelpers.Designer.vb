@@ -45,8 +45,8 @@ Partial Module ChartHelpers
                     AR.Bounds.Y = (MathHelper.Minimum(points.Y1, points.Y2) - x / 2) - 0.5
                     AR.Bounds.Height = x + 1
                 Else
-                    AR.Bounds.Y = MathHelper.Minimum(points.Y1, points.Y2) - ((MathHelper.ScaleValue(m_aa_cas_t.CapWidth, og_aa_cas_t.CapWidth) / 2) * x) - 0.5
-                    AR.Bounds.Height = (MathHelper.ScaleValue(m_aa_cas_t.CapWidth, og_aa_cas_t.CapWidth) * x) + 1
+                    AR.Bounds.Y = MathHelper.Minimum(points.Y1, points.Y2) - ((MathHelper.Larger(m_aa_cas_t.CapWidth, og_aa_cas_t.CapWidth) / 2) * x) - 0.5
+                    AR.Bounds.Height = (MathHelper.Larger(m_aa_cas_t.CapWidth, og_aa_cas_t.CapWidth) * x) + 1
                 End If
 
             Case 5
@@ -61,7 +61,7 @@ Partial Module ChartHelpers
                 Dim lead_cap As Single, span_cap As Single
                 Call GeometryUtil.GetCapOffsets(m_aa_cas_t.CapLength, og_aa_cas_t.CapLength, lead_cap, span_cap)
                 Dim vrt_lct As Single
-                vrt_lct = MathHelper.ScaleValue(m_aa_cas_t.CapWidth, og_aa_cas_t.CapWidth) / 2
+                vrt_lct = MathHelper.Larger(m_aa_cas_t.CapWidth, og_aa_cas_t.CapWidth) / 2
                 If vrt_lct <= 0 Then
                     vrt_lct = 1
                 End If
@@ -86,8 +86,8 @@ Partial Module ChartHelpers
                     AR.Bounds.X = (MathHelper.Minimum(points.X1, points.X2) - (x / 2)) - 0.5
                     AR.Bounds.Width = x + 1
                 Else
-                    AR.Bounds.X = MathHelper.Minimum(points.X1, points.X2) - ((MathHelper.ScaleValue(m_aa_cas_t.CapWidth, og_aa_cas_t.CapWidth) / 2) * x) - 0.5
-                    AR.Bounds.Width = (MathHelper.ScaleValue(m_aa_cas_t.CapWidth, og_aa_cas_t.CapWidth) * x) + 1
+                    AR.Bounds.X = MathHelper.Minimum(points.X1, points.X2) - ((MathHelper.Larger(m_aa_cas_t.CapWidth, og_aa_cas_t.CapWidth) / 2) * x) - 0.5
+                    AR.Bounds.Width = (MathHelper.Larger(m_aa_cas_t.CapWidth, og_aa_cas_t.CapWidth) * x) + 1
                 End If
 
             Case 3
@@ -101,7 +101,7 @@ Partial Module ChartHelpers
                 End If
                 x = GeometryUtil.GetCapScale(n_aa_cas_t.LCType, lineGroups.Group(r2).Style.Width)
                 Dim cap_max As Single
-                cap_max = MathHelper.ScaleValue(m_aa_cas_t.CapWidth, og_aa_cas_t.CapWidth)
+                cap_max = MathHelper.Larger(m_aa_cas_t.CapWidth, og_aa_cas_t.CapWidth)
                 If cap_max <= 0 Then
                     cap_max = 1
                 End If
@@ -369,7 +369,7 @@ Partial Module ChartHelpers
 
         '**** draw picture ****
 
-        sym_pen = New Pen(Color.Black, MathHelper.ScaleValue(lineGroups.Group(0).Style.Width, 1))
+        sym_pen = New Pen(Color.Black, MathHelper.Larger(lineGroups.Group(0).Style.Width, 1))
 
         bmp = New Bitmap(CInt(box_wdt), CInt(box_hgt))
 

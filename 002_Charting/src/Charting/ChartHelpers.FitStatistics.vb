@@ -416,10 +416,10 @@ Partial Friend Module ChartHelpers
                 If .Ref(j).Active * .Ref(j).Valid Then
                     Dim xMin, xMax, yMin, yMax As Single
                     xMin = MathHelper.ClipCX(Plot.Meta.AxisLoc(0), Plot.Meta.AxisLoc(1))
-                    xMax = MathHelper.ScaleValue(Plot.Meta.AxisLoc(0), Plot.Meta.AxisLoc(1))
+                    xMax = MathHelper.Larger(Plot.Meta.AxisLoc(0), Plot.Meta.AxisLoc(1))
 
                     yMin = MathHelper.ClipCX(Plot.Meta.AxisLoc(3), Plot.Meta.AxisLoc(2))
-                    yMax = MathHelper.ScaleValue(Plot.Meta.AxisLoc(3), Plot.Meta.AxisLoc(2))
+                    yMax = MathHelper.Larger(Plot.Meta.AxisLoc(3), Plot.Meta.AxisLoc(2))
                     'X Location
                     Value = CDbl(Plot.ExtraSymbols.Ref(j).LocationX)
                     ' The location goes through the axis scale (for example, log) before it is

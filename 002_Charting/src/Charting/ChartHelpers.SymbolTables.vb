@@ -467,8 +467,8 @@ Partial Module ChartHelpers
 		' The rectangle is moved up 0.05 and shortened by 0.05; Abs keeps a negative size from
 		' reaching the brush.
 		R.Y = R.Y - 0.05F
-		R.Height = MathHelper.ScaleValue(Math.Abs(R.Height - 0.05F), 0.001)
-		R.Width = MathHelper.ScaleValue(Math.Abs(R.Width), 0.001)
+		R.Height = MathHelper.Larger(Math.Abs(R.Height - 0.05F), 0.001)
+		R.Width = MathHelper.Larger(Math.Abs(R.Width), 0.001)
         ' Blue and Yellow are never seen, because InterpolationColors below replaces them. The
         ' angle is mirrored, since GDI+ measures clockwise.
         Dim lgb As New System.Drawing.Drawing2D.LinearGradientBrush(R, Color.Blue, Color.Yellow, 360.0F - fill.Angle)
@@ -489,8 +489,8 @@ Partial Module ChartHelpers
 		Dim R As System.Drawing.RectangleF
 		R = fill.Bounds
         R.Y -= 0.05F
-		R.Height = MathHelper.ScaleValue(Math.Abs(R.Height - 0.05F), 0.001)
-		R.Width = MathHelper.ScaleValue(Math.Abs(R.Width), 0.001)
+		R.Height = MathHelper.Larger(Math.Abs(R.Height - 0.05F), 0.001)
+		R.Width = MathHelper.Larger(Math.Abs(R.Width), 0.001)
         Dim lgb As New System.Drawing.Drawing2D.LinearGradientBrush(R, Color.Blue, Color.Yellow, 360.0F - fill.Angle)
         ' Same size rule as above: N + 2 entries, which the builder must fill.
         Dim cb As New Drawing2D.ColorBlend(fill.Gradient.N + 2)

@@ -178,8 +178,8 @@ Partial Module ChartHelpers
                     fill.Bounds.Y = MathHelper.MinValue(points.Y1, points.Y2) - capScale / 2 - 0.5
                     fill.Bounds.Height = capScale + 1
                 Else
-                    fill.Bounds.Y = MathHelper.MinValue(points.Y1, points.Y2) - MathHelper.ScaleValue(beginCap.CapWidth, endCap.CapWidth) / 2 * capScale - 0.5
-                    fill.Bounds.Height = MathHelper.ScaleValue(beginCap.CapWidth, endCap.CapWidth) * capScale + 1
+                    fill.Bounds.Y = MathHelper.MinValue(points.Y1, points.Y2) - MathHelper.Larger(beginCap.CapWidth, endCap.CapWidth) / 2 * capScale - 0.5
+                    fill.Bounds.Height = MathHelper.Larger(beginCap.CapWidth, endCap.CapWidth) * capScale + 1
                 End If
 
             Case 5
@@ -198,7 +198,7 @@ Partial Module ChartHelpers
                 ' Unlike mode 0, this mode measures from the BX/BY points, and its cap lengths
                 ' come from GetCapOffsets.
                 GeometryUtil.GetCapOffsets(beginCap.CapLength, endCap.CapLength, leadLength, trailLength)
-                halfWidth = MathHelper.ScaleValue(beginCap.CapWidth, endCap.CapWidth) / 2
+                halfWidth = MathHelper.Larger(beginCap.CapWidth, endCap.CapWidth) / 2
                 ' Keeps the cross-axis padding above zero when neither end has an arrow.
                 If halfWidth <= 0 Then halfWidth = 1.0!
                 fill.Bounds.X = MathHelper.MinValue(points.BX1, points.BX2) - leadLength * capScale - 0.5
@@ -227,8 +227,8 @@ Partial Module ChartHelpers
                     fill.Bounds.X = MathHelper.MinValue(points.X1, points.X2) - capScale / 2 - 0.5
                     fill.Bounds.Width = capScale + 1
                 Else
-                    fill.Bounds.X = MathHelper.MinValue(points.X1, points.X2) - MathHelper.ScaleValue(beginCap.CapWidth, endCap.CapWidth) / 2 * capScale - 0.5
-                    fill.Bounds.Width = MathHelper.ScaleValue(beginCap.CapWidth, endCap.CapWidth) * capScale + 1
+                    fill.Bounds.X = MathHelper.MinValue(points.X1, points.X2) - MathHelper.Larger(beginCap.CapWidth, endCap.CapWidth) / 2 * capScale - 0.5
+                    fill.Bounds.Width = MathHelper.Larger(beginCap.CapWidth, endCap.CapWidth) * capScale + 1
                 End If
 
             Case 3
@@ -244,7 +244,7 @@ Partial Module ChartHelpers
                 End If
                 capScale = GeometryUtil.GetCapScale(widerCap.LCType, line.Style.Width)
 
-                capWidth = MathHelper.ScaleValue(beginCap.CapWidth, endCap.CapWidth)
+                capWidth = MathHelper.Larger(beginCap.CapWidth, endCap.CapWidth)
                 ' Same floor as mode 5, so a line with no arrow heads still gets width on X.
                 If capWidth <= 0 Then capWidth = 1.0!
                 fill.Bounds.Y = MathHelper.MinValue(points.BY1, points.BY2) - beginCap.CapLength * capScale - 0.5

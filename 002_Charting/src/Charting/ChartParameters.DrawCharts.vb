@@ -222,8 +222,8 @@ Namespace Charting
             End If
             ' As on the average chart, the first LineKind slot gets the widest pair. When
             ' PrimaryMult is not positive, all three pairs collapse onto the centre.
-            Tmp2 = MathHelper.ScaleValue(_chartParams.rcenter(XbarCharts(FontStyle).Segment) + Incr * LineOrder, 0.0)
-            Tmp1 = MathHelper.ScaleValue(_chartParams.rcenter(XbarCharts(FontStyle).Segment) + Incr * -LineOrder, 0.0)
+            Tmp2 = MathHelper.Larger(_chartParams.rcenter(XbarCharts(FontStyle).Segment) + Incr * LineOrder, 0.0)
+            Tmp1 = MathHelper.Larger(_chartParams.rcenter(XbarCharts(FontStyle).Segment) + Incr * -LineOrder, 0.0)
             AxisLayoutModule.AddPoint(FontStyle, Tmp1, Tmp2, AllLines(LineKind).Groups(1))
             LineKind += 1
           Next

@@ -19,11 +19,11 @@ Partial Friend NotInheritable Class ChartParameters
                 Slope = Correlation
                 LimitHigh = MathHelper2.AnnXSigmaPrimary(_chartParams.mincount(MinimumRows), FittedValues)
                 Variance = MathHelper2.AnnXSigmaSecondary(_chartParams.mincount(MinimumRows), SampleValues)
-                Residual = MathHelper.ScaleValue(Slope, Variance)
+                Residual = MathHelper.Larger(Slope, Variance)
                 Tolerance = CovarianceMatrix(MinimumRows, ReferenceCount)
                 Depth = LimitLow * _sigmaTable(MinimumRows, ReferenceCount)
                 Density = LimitHigh * _sigmaTable(MinimumRows, ReferenceCount)
-                Height = MathHelper.ScaleValue(Depth, Density)
+                Height = MathHelper.Larger(Depth, Density)
                 ' MidValue and EndValue hold the display range as it was before this subgroup
                 ' widens it.
                 MidValue = LowerControlLimit
@@ -33,12 +33,12 @@ Partial Friend NotInheritable Class ChartParameters
                 Spacing = _chartParams.FirstMeanConstant
                 MarginLeft = MathHelper2.QCFirstStageGSigma(_chartParams.mincount(MinimumRows))
                 Width = MathHelper2.AnnSSigmaPrimary(_chartParams.mincount(MinimumRows), MarginLeft)
-                MarginRight = MathHelper.ScaleValue(UpperLimit, MarginLeft)
-                MaximumY = MathHelper.ScaleValue(Spacing, Width)
+                MarginRight = MathHelper.Larger(UpperLimit, MarginLeft)
+                MaximumY = MathHelper.Larger(Spacing, Width)
                 Tolerance = _altMeanTable(MinimumRows, ReferenceCount)
                 Depth = Spacing * _sigmaTable(MinimumRows, ReferenceCount)
                 Density = Width * _sigmaTable(MinimumRows, ReferenceCount)
-                Height = MathHelper.ScaleValue(Depth, Density)
+                Height = MathHelper.Larger(Depth, Density)
                 MidValue = Inertia
                 EndValue = Exponent
             End If

@@ -243,8 +243,8 @@ Namespace Charting
                             sduppercap = 0
                         End If
 
-                        barudval = MathHelper.ScaleValue(Parameters.rcenter(Bars(CurrentIndex).Segment) + (sduppercap * mult), 0)
-                        barsval = MathHelper.ScaleValue(Parameters.rcenter(Bars(CurrentIndex).Segment) + (sduppercap * (-mult)), 0)
+                        barudval = MathHelper.Larger(Parameters.rcenter(Bars(CurrentIndex).Segment) + (sduppercap * mult), 0)
+                        barsval = MathHelper.Larger(Parameters.rcenter(Bars(CurrentIndex).Segment) + (sduppercap * (-mult)), 0)
 
                         AxisLayoutModule.AddPoint(CurrentIndex, barsval, barudval, ochartgrpr(lineKind).Groups(1))
                         lineKind = CType(lineKind + 1, AxisLayoutModule.LineLabelKind)

@@ -18,11 +18,11 @@ Namespace Charting
                     _centerSum = _baseCenter
                     _stdDevScale = MathHelper2.LookupCountFactor(Parameters.mincount(GroupIndex), CountTable)
                     _rangeSigma = MathHelper2.LookupSeriesFactor(Parameters.mincount(GroupIndex), _dataSeries)
-                    _combinedSigma = MathHelper.ScaleValue(_centerSum, _rangeSigma)
+                    _combinedSigma = MathHelper.Larger(_centerSum, _rangeSigma)
                     _centerValue = RangeFactors(GroupIndex, ColumnIndex)
                     _sigmaDeviation = _meanScale * SigmaTable(GroupIndex, ColumnIndex)
                     _heightValue = _stdDevScale * SigmaTable(GroupIndex, ColumnIndex)
-                    _sigmaBand = MathHelper.ScaleValue(_sigmaDeviation, _heightValue)
+                    _sigmaBand = MathHelper.Larger(_sigmaDeviation, _heightValue)
                     ' This snapshots the running bounds before this group's limits can widen them,
                     ' so each group sees the extremes left by the groups before it.
                     _lowerLimitMin = _minLowerBound
@@ -32,12 +32,12 @@ Namespace Charting
                     _lastMean = Parameters.FirstMeanConstant
                     _groupSigma = MathHelper2.ComputeGroupSigma(Parameters.mincount(GroupIndex))
                     _averageLength = MathHelper2.ComputeAverageLength(Parameters.mincount(GroupIndex), _groupSigma)
-                    CountSigma = MathHelper.ScaleValue(_lowerControlLimit, _groupSigma)
-                    F1Factor = MathHelper.ScaleValue(_lastMean, _averageLength)
+                    CountSigma = MathHelper.Larger(_lowerControlLimit, _groupSigma)
+                    F1Factor = MathHelper.Larger(_lastMean, _averageLength)
                     _centerValue = AltMeanTable(GroupIndex, ColumnIndex)
                     _sigmaDeviation = _lastMean * SigmaTable(GroupIndex, ColumnIndex)
                     _heightValue = _averageLength * SigmaTable(GroupIndex, ColumnIndex)
-                    _sigmaBand = MathHelper.ScaleValue(_sigmaDeviation, _heightValue)
+                    _sigmaBand = MathHelper.Larger(_sigmaDeviation, _heightValue)
                     _lowerLimitMin = _rangeLowerMin
                     _poolScale = _lineOffset
                 End If

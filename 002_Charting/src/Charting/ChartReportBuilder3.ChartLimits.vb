@@ -21,11 +21,11 @@ Namespace Charting
                     Ratio = Weight
                     Beta = MathHelper2.LookupSampleFactor(_chartParams.mincount(_currentIndex), Samples)
                     Tolerance = MathHelper2.LookupValueFactor(_chartParams.mincount(_currentIndex), Values)
-                    Precision = MathHelper.ScaleValue(Ratio, Tolerance)
+                    Precision = MathHelper.Larger(Ratio, Tolerance)
                     StepY = Matrix(_currentIndex, Capacity)
                     Deviation = Alpha * OffsetMatrix(_currentIndex, Capacity)
                     Variance = Beta * OffsetMatrix(_currentIndex, Capacity)
-                    ControlLowerLimit = MathHelper.ScaleValue(Deviation, Variance)
+                    ControlLowerLimit = MathHelper.Larger(Deviation, Variance)
                     Survival = Target
                     Hazard = LowerSpec
                 Else
@@ -33,12 +33,12 @@ Namespace Charting
                     Centerline = _chartParams.FirstMeanConstant
                     OriginY = MathHelper2.ComputeOrigin(_chartParams.mincount(_currentIndex))
                     ControlUpperLimit = MathHelper2.ComputeUpperFactor(_chartParams.mincount(_currentIndex), OriginY)
-                    StepX = MathHelper.ScaleValue(MaxY, OriginY)
-                    Maximum = MathHelper.ScaleValue(Centerline, ControlUpperLimit)
+                    StepX = MathHelper.Larger(MaxY, OriginY)
+                    Maximum = MathHelper.Larger(Centerline, ControlUpperLimit)
                     StepY = Transform(_currentIndex, Capacity)
                     Deviation = Centerline * OffsetMatrix(_currentIndex, Capacity)
                     Variance = ControlUpperLimit * OffsetMatrix(_currentIndex, Capacity)
-                    ControlLowerLimit = MathHelper.ScaleValue(Deviation, Variance)
+                    ControlLowerLimit = MathHelper.Larger(Deviation, Variance)
                     Survival = Gap
                     Hazard = Floor
                 End If

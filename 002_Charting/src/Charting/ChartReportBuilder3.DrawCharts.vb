@@ -243,8 +243,8 @@ Namespace Charting
                         Else
                             myr0 = 0
                         End If
-                        upperVal = MathHelper.ScaleValue(_chartParams.rcenter(_xbarRecords(_pointIndex).Segment) + myr0 * K, 0)
-                        lowerVal = MathHelper.ScaleValue(_chartParams.rcenter(_xbarRecords(_pointIndex).Segment) + myr0 * -K, 0)
+                        upperVal = MathHelper.Larger(_chartParams.rcenter(_xbarRecords(_pointIndex).Segment) + myr0 * K, 0)
+                        lowerVal = MathHelper.Larger(_chartParams.rcenter(_xbarRecords(_pointIndex).Segment) + myr0 * -K, 0)
                         AxisLayoutModule.AddPoint(_pointIndex, lowerVal, upperVal, myplot(lineKind).Groups(1))
                         lineKind += 1
                     Next

@@ -410,8 +410,8 @@ Partial Module ColorConversion
             G = .Values(1) / 255
             B = .Values(2) / 255
         End With
-        Max = MathHelper.ScaleValue(R, G)
-        Max = MathHelper.ScaleValue(Max, B)
+        Max = MathHelper.Larger(R, G)
+        Max = MathHelper.Larger(Max, B)
 
         Min = MathHelper.MinOf(R, G)
         Min = MathHelper.MinOf(Min, B)

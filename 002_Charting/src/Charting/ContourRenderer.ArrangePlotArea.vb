@@ -103,7 +103,7 @@ Partial Module ContourRenderer
 
     ContourPlot.Axis(2).DataTickLength = 0
     ContourPlot.Meta.AxisLoc(2) += _
-    MathHelper.ScaleValue(XAxisLabelHeight, XAxisTitleHeight, ContourPlot.Axis(2).DataTickLength)
+    MathHelper.Larger(XAxisLabelHeight, XAxisTitleHeight, ContourPlot.Axis(2).DataTickLength)
 
     If ContourPlot.Axis(2).Line.Active Then
       ContourPlot.Meta.AxisLoc(2) += ContourPlot.Axis(2).Line.Group(0).Style.Width / 2
@@ -150,7 +150,7 @@ Partial Module ContourRenderer
     XAxisTitleHeight = GeometryUtil.GetTic(ContourPlot.Axis(3).TickMinor)
 
     ContourPlot.Axis(3).DataTickLength = 0
-    i += MathHelper.ScaleValue(XAxisLabelHeight, XAxisTitleHeight, ContourPlot.Axis(3).DataTickLength)
+    i += MathHelper.Larger(XAxisLabelHeight, XAxisTitleHeight, ContourPlot.Axis(3).DataTickLength)
 
     'Add bottom Ref Line 
     With ContourPlot.Axis(3)
@@ -416,7 +416,7 @@ Partial Module ContourRenderer
     XAxisLabelHeight = GeometryUtil.GetTic(ContourPlot.Axis(0).TickMajor)
     XAxisTitleHeight = GeometryUtil.GetTic(ContourPlot.Axis(0).TickMinor)
     ContourPlot.Axis(0).DataTickLength = 0
-    ContourPlot.Meta.AxisLoc(0) += MathHelper.ScaleValue(XAxisLabelHeight, XAxisTitleHeight, _
+    ContourPlot.Meta.AxisLoc(0) += MathHelper.Larger(XAxisLabelHeight, XAxisTitleHeight, _
     ContourPlot.Axis(0).DataTickLength)
 
     If ContourPlot.Axis(0).Line.Active Then
@@ -445,7 +445,7 @@ Partial Module ContourRenderer
     XAxisTitleHeight = GeometryUtil.GetTic(ContourPlot.Axis(1).TickMinor)
 
     ContourPlot.Axis(1).DataTickLength = 0
-    i += MathHelper.ScaleValue(XAxisLabelHeight, XAxisTitleHeight, ContourPlot.Axis(1).DataTickLength)
+    i += MathHelper.Larger(XAxisLabelHeight, XAxisTitleHeight, ContourPlot.Axis(1).DataTickLength)
 
     If ContourPlot.Axis(1).Line.Active Then
       i += ContourPlot.Axis(1).Line.Group(0).Style.Width / 2

@@ -25,7 +25,7 @@ Partial Module ContourRenderer
             minHold = -1.7E+308 : maxHold = -1.7E+308
 
             If Len(Trim(plot.ZAxis.Ref.MinHold)) > 0 Then
-                minHold = MathHelper.ReadDouble(plot.ZAxis.Ref.MinHold) : minValue = MathHelper.ScaleValue(minHold, plot.ZAxis.Ref.DataMinNice)
+                minHold = MathHelper.ReadDouble(plot.ZAxis.Ref.MinHold) : minValue = MathHelper.Larger(minHold, plot.ZAxis.Ref.DataMinNice)
             End If
             If Len(Trim(plot.ZAxis.Ref.MaxHold)) > 0 Then
                 maxHold = MathHelper.ReadDouble(plot.ZAxis.Ref.MaxHold) : maxValue = MathHelper.ScaleMaxValue(maxHold, plot.ZAxis.Ref.DataMaxNice)
@@ -425,7 +425,7 @@ Partial Module ContourRenderer
             minLabel = dataMin : maxLabel = dataMax
 
             If Len(Trim(plot.GradientLegend.LabelNumberMin)) > 0 Then
-                minHold = MathHelper.ReadDouble(plot.GradientLegend.LabelNumberMin) : minLabel = MathHelper.ScaleValue(minHold, dataMin)
+                minHold = MathHelper.ReadDouble(plot.GradientLegend.LabelNumberMin) : minLabel = MathHelper.Larger(minHold, dataMin)
             End If
 
             If Len(Trim(plot.GradientLegend.LabelNumberMax)) > 0 Then

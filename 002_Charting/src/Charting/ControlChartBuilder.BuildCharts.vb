@@ -133,9 +133,9 @@ Namespace Charting
                         ' Zone lines sit at whole steps of the slope either side of the segment
                         ' centre. Example: centre 10, primary upper 16, PrimaryMult 3 gives slope
                         ' 2, so the bands are 4 to 16, 6 to 14 and 8 to 12.
-                        tempoffset = MathHelper.ScaleValue(_parameters.rcenter(_points(_pointIndex).Segment) + tempslope * PlineCounter, 0)
+                        tempoffset = MathHelper.Larger(_parameters.rcenter(_points(_pointIndex).Segment) + tempslope * PlineCounter, 0)
                         Dim tempbottom As Double
-                        tempbottom = MathHelper.ScaleValue(_parameters.rcenter(_points(_pointIndex).Segment) + tempslope * -PlineCounter, 0)
+                        tempbottom = MathHelper.Larger(_parameters.rcenter(_points(_pointIndex).Segment) + tempslope * -PlineCounter, 0)
                         Call AxisLayoutModule.AddPoint(_pointIndex, tempbottom, tempoffset, PLines(lineKind).Groups(1))
                         lineKind = CType(lineKind + 1, AxisLayoutModule.LineLabelKind)
                     Next PlineCounter

@@ -8,11 +8,11 @@ Partial Friend NotInheritable Class ControlChartBuilder
                 Sigma = Mean
                 Correlation = MathHelper2.RangeCenterFactor(_parameters.mincount(Phase), ResidualValues)
                 Variance = MathHelper2.RangeSpreadFactor(_parameters.mincount(Phase), SeriesValues)
-                StdError = MathHelper.ScaleValue(Sigma, Variance)
+                StdError = MathHelper.Larger(Sigma, Variance)
                 Scale = Matrix(Phase, Mode)
                 ScaleFactor = Coefficient * CorrelationMatrix(Phase, Mode)
                 CenterX = Correlation * CorrelationMatrix(Phase, Mode)
-                BaseLine = MathHelper.ScaleValue(ScaleFactor, CenterX)
+                BaseLine = MathHelper.Larger(ScaleFactor, CenterX)
                 ' These copy the plotting bounds before this stage widens them, so they hold the
                 ' bounds as they stood when the stage began.
                 Length = Midpoint
@@ -22,12 +22,12 @@ Partial Friend NotInheritable Class ControlChartBuilder
                 Factor = _parameters.FirstMeanConstant
                 MaxY = MathHelper2.SigmaCenterFactor(_parameters.mincount(Phase))
                 Precision = MathHelper2.SigmaSpreadFactor(_parameters.mincount(Phase), MaxY)
-                OriginX = MathHelper.ScaleValue(MaxX, MaxY)
-                MaxValue = MathHelper.ScaleValue(Factor, Precision)
+                OriginX = MathHelper.Larger(MaxX, MaxY)
+                MaxValue = MathHelper.Larger(Factor, Precision)
                 Scale = Heatmap(Phase, Mode)
                 ScaleFactor = Factor * CorrelationMatrix(Phase, Mode)
                 CenterX = Precision * CorrelationMatrix(Phase, Mode)
-                BaseLine = MathHelper.ScaleValue(ScaleFactor, CenterX)
+                BaseLine = MathHelper.Larger(ScaleFactor, CenterX)
                 Length = Base
                 Depth = Exponent
             End If

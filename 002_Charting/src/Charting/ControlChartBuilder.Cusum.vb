@@ -44,8 +44,8 @@ Partial Friend NotInheritable Class ControlChartBuilder
                             ' This is the standardized mean. For example, xbar 10.6, center 10 and
                             ' sigma 0.2 give Phi = 3.
                             Phi = (_points(_pointIndex).xbar - _parameters.XCenter(Phase)) / _parameters.XSigma(Phase)
-                            Position = MathHelper.ScaleValue(0.0#, Phi - _parameters.CuSumK + Position)
-                            Displacement = MathHelper.ScaleValue(0.0#, -Phi - _parameters.CuSumK + Displacement)
+                            Position = MathHelper.Larger(0.0#, Phi - _parameters.CuSumK + Position)
+                            Displacement = MathHelper.Larger(0.0#, -Phi - _parameters.CuSumK + Displacement)
                             _points(_pointIndex).Cusum.Upper = Position
                             ' The lower sum is kept positive while accumulating and stored
                             ' negated, so it plots below zero.

@@ -12,11 +12,11 @@ Namespace Charting
                     _meanSeed = _fallbackMean
                     _meanAverage = MathHelper2.LookupTableValue(_barParams.mincount(_chartIndex), _sampleMeans)
                     _rangeSpan = MathHelper2.LookupTableValue2(_barParams.mincount(_chartIndex), _sampleSums)
-                    _combinedSigma = MathHelper.ScaleValue(_meanSeed, _rangeSpan)
+                    _combinedSigma = MathHelper.Larger(_meanSeed, _rangeSpan)
                     _centerLine = _centerFactors(_chartIndex, _columnIndex)
                     _residual = _meanValue * _sampleSizes(_chartIndex, _columnIndex)
                     _correlation = _meanAverage * _sampleSizes(_chartIndex, _columnIndex)
-                    _intercept = MathHelper.ScaleValue(_residual, _correlation)
+                    _intercept = MathHelper.Larger(_residual, _correlation)
                     _sigmaLimit = _marginLeft
                     _fillOpacity = _marginBottom
                 Else
@@ -24,12 +24,12 @@ Namespace Charting
                     _firstSample = _barParams.FirstMeanConstant
                     _barGap = MathHelper2.ComputeFactor(_barParams.mincount(_chartIndex))
                     _secondSample = MathHelper2.ComputeFactor2(_barParams.mincount(_chartIndex), _barGap)
-                    _axisOffset = MathHelper.ScaleValue(_previousCenter, _barGap)
-                    _f1Value = MathHelper.ScaleValue(_firstSample, _secondSample)
+                    _axisOffset = MathHelper.Larger(_previousCenter, _barGap)
+                    _f1Value = MathHelper.Larger(_firstSample, _secondSample)
                     _centerLine = _altCenterTable(_chartIndex, _columnIndex)
                     _residual = _firstSample * _sampleSizes(_chartIndex, _columnIndex)
                     _correlation = _secondSample * _sampleSizes(_chartIndex, _columnIndex)
-                    _intercept = MathHelper.ScaleValue(_residual, _correlation)
+                    _intercept = MathHelper.Larger(_residual, _correlation)
                     _sigmaLimit = _chiSquare
                     _fillOpacity = _pValue
                 End If

@@ -274,9 +274,9 @@ Partial Friend NotInheritable Class ControlChartCalculator
                     Else
                         d = 0
                     End If
-                    ' ScaleValue is applied to the zone lines only, not to the center line below.
-                    v = MathHelper.ScaleValue(_chartParams.rcenter(_subgroups(Me.RenderHeight).Segment) + d * k, 0)
-                    t = MathHelper.ScaleValue(_chartParams.rcenter(_subgroups(Me.RenderHeight).Segment) + d * - k, 0)
+                    ' Larger is applied to the zone lines only, not to the center line below.
+                    v = MathHelper.Larger(_chartParams.rcenter(_subgroups(Me.RenderHeight).Segment) + d * k, 0)
+                    t = MathHelper.Larger(_chartParams.rcenter(_subgroups(Me.RenderHeight).Segment) + d * - k, 0)
                     AxisLayoutModule.AddPoint(Me.RenderHeight, t, v, s(u).Groups(1))
                     u = u + 1
                 Next

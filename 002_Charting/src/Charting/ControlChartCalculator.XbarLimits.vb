@@ -12,12 +12,12 @@ Namespace Charting
                     NominalCenter = InitialCenter
                     Beta = CDbl(MathHelper2.BetaFactor(_chartParams.mincount(RowIndex), Residuals))
                     Intercept = CDbl(MathHelper2.InterceptFactor(_chartParams.mincount(RowIndex), SubgroupWeights))
-                    CombinedError = MathHelper.ScaleValue(NominalCenter, Intercept)
+                    CombinedError = MathHelper.Larger(NominalCenter, Intercept)
 
                     CenterLine = CoefficientTable(RowIndex, ColumnIndex)
                     Kurtosis = Alpha * Plane(RowIndex, ColumnIndex)
                     Coefficient = Beta * Plane(RowIndex, ColumnIndex)
-                    SigmaCenter = MathHelper.ScaleValue(Kurtosis, Coefficient)
+                    SigmaCenter = MathHelper.Larger(Kurtosis, Coefficient)
                     ' Holds the outer bounds as they stood before this row updates them.
                     CarryLower = Bias
                     CarryUpper = MaxUpper
@@ -26,13 +26,13 @@ Namespace Charting
                     MeanSquare = _chartParams.FirstMeanConstant
                     SigmaEstimate = MathHelper2.SigmaFactor(_chartParams.mincount(RowIndex))
                     SecondarySigma = CDbl(MathHelper2.SecondarySigmaFactor(_chartParams.mincount(RowIndex), SigmaEstimate))
-                    CombinedSpread = MathHelper.ScaleValue(MaxY, SigmaEstimate)
-                    SecondaryCombinedSpread = MathHelper.ScaleValue(MeanSquare, SecondarySigma)
+                    CombinedSpread = MathHelper.Larger(MaxY, SigmaEstimate)
+                    SecondaryCombinedSpread = MathHelper.Larger(MeanSquare, SecondarySigma)
 
                     CenterLine = SecondaryCoefficients(RowIndex, ColumnIndex)
                     Kurtosis = MeanSquare * Plane(RowIndex, ColumnIndex)
                     Coefficient = SecondarySigma * Plane(RowIndex, ColumnIndex)
-                    SigmaCenter = MathHelper.ScaleValue(Kurtosis, Coefficient)
+                    SigmaCenter = MathHelper.Larger(Kurtosis, Coefficient)
                     CarryLower = Constant
                     CarryUpper = Exponent
                 End If

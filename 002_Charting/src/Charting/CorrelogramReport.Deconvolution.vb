@@ -6,7 +6,7 @@ Partial Friend NotInheritable Class CorrelogramReport
         Column = Chunk + Lane * ColumnFactor + Batch + Track * ColumnFactor
         Inputs = New Double(Layer) {}
         Proportions = New Double(Column) {}
-        Dim lagCount As Integer = MathHelper.ScaleValue(ExtraCount, 1)
+        Dim lagCount As Integer = MathHelper.Larger(ExtraCount, 1)
         Row = lagCount
         Outputs = New Double(Row) {}
 

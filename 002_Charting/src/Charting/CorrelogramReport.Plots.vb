@@ -247,7 +247,7 @@ Partial Friend NotInheritable Class CorrelogramReport
             LabelSub.X = "SSDI, 10%"
             LabelSub.T = "Plot of " & LabelSub.Y
 
-            KMPlotHelpers.Render(KMPlotHelpers.PlotKind.DualGroupPlain, MathHelper.ScaleValue(SeriesLength, Position2), _
+            KMPlotHelpers.Render(KMPlotHelpers.PlotKind.DualGroupPlain, MathHelper.Larger(SeriesLength, Position2), _
                 PlotData, LabelSub, _
                 [Variant], Precision, RowCount, Keys, Entries, Panel)
 

@@ -467,7 +467,7 @@ Namespace Charting
 
             xm = (Bound1 + Bound2) / 2.0#
             a = MathHelper.MinValue(Bound1, Bound2)
-            b = MathHelper.ScaleValue(Bound1, Bound2)
+            b = MathHelper.Larger(Bound1, Bound2)
             v = xm
             w = v
             x = v
@@ -1656,8 +1656,8 @@ Namespace Charting
                         ScoreEvaluator.P2TestDifference(Score)
                         .TS1 = Score.DY
                         .Prob1 = 1.0# - MathHelper2.NormalCdf(Score.DY)
-                        .Ts = MathHelper.ScaleValue(.TS1, .TS2)
-                        .Prob = MathHelper.ScaleValue(.Prob1, .Prob2)
+                        .Ts = MathHelper.Larger(.TS1, .TS2)
+                        .Prob = MathHelper.Larger(.Prob1, .Prob2)
                         ' WFlag = 1 makes WriteHypothesisRow print both halves as well as the
                         ' combined row.
                         .WFlag = 1
@@ -1682,8 +1682,8 @@ Namespace Charting
                         ScoreEvaluator.P2TestRatio(Score)
                         .Prob1 = 1.0# - MathHelper2.NormalCdf(Score.DY)
                         .TS1 = Score.DY
-                        .Ts = MathHelper.ScaleValue(.TS1, .TS2)
-                        .Prob = MathHelper.ScaleValue(.Prob1, .Prob2)
+                        .Ts = MathHelper.Larger(.TS1, .TS2)
+                        .Prob = MathHelper.Larger(.Prob1, .Prob2)
                         .WFlag = 1
                     End With
                 Case 47, 75, 76
@@ -1713,8 +1713,8 @@ Namespace Charting
                         ReportWriter3.ComputeScoreCurve(Score, Scores, ProbVals, TsVals, frmRoot)
                         .Prob2 = ProbVals(1)
                         .TS2 = TsVals(1)
-                        .Ts = MathHelper.ScaleValue(.TS1, .TS2)
-                        .Prob = MathHelper.ScaleValue(.Prob1, .Prob2)
+                        .Ts = MathHelper.Larger(.TS1, .TS2)
+                        .Prob = MathHelper.Larger(.Prob1, .Prob2)
                         .WFlag = 1
                     End With
                 Case 48, 79, 80
@@ -1739,8 +1739,8 @@ Namespace Charting
                         ReportWriter3.ComputeScoreCurve(Score, Scores, ProbVals, TsVals, frmRoot)
                         .Prob2 = ProbVals(1)
                         .TS2 = Score.DY
-                        .Ts = MathHelper.ScaleValue(.TS1, .TS2)
-                        .Prob = MathHelper.ScaleValue(.Prob1, .Prob2)
+                        .Ts = MathHelper.Larger(.TS1, .TS2)
+                        .Prob = MathHelper.Larger(.Prob1, .Prob2)
                         .WFlag = 1
                     End With
                 Case 81, 82
@@ -1820,8 +1820,8 @@ Namespace Charting
                         ScoreEvaluator.P2TestOR(Score)
                         .TS1 = Score.DY
                         .Prob1 = 1.0# - MathHelper2.NormalCdf(Score.DY)
-                        .Ts = MathHelper.ScaleValue(.TS1, .TS2)
-                        .Prob = MathHelper.ScaleValue(.Prob1, .Prob2)
+                        .Ts = MathHelper.Larger(.TS1, .TS2)
+                        .Prob = MathHelper.Larger(.Prob1, .Prob2)
                         .WFlag = 1
                     End With
                 Case 89, 90
@@ -1847,8 +1847,8 @@ Namespace Charting
                         ReportWriter3.ComputeScoreCurve(Score, Scores, ProbVals, TsVals, frmRoot)
                         .Prob2 = ProbVals(1)
                         .TS2 = Score.DY
-                        .Ts = MathHelper.ScaleValue(.TS1, .TS2)
-                        .Prob = MathHelper.ScaleValue(.Prob1, .Prob2)
+                        .Ts = MathHelper.Larger(.TS1, .TS2)
+                        .Prob = MathHelper.Larger(.Prob1, .Prob2)
                         .WFlag = 1
                     End With
                 Case 91, 92

@@ -80,7 +80,7 @@ Partial Module KMPlotHelpers
         i = GeometryUtil.GetTic(d.Axis(2).TickMajor)
         j = GeometryUtil.GetTic(d.Axis(2).TickMinor)
         d.Axis(2).DataTickLength = 0
-        d.Meta.AxisLoc(2) = d.Meta.AxisLoc(2) + MathHelper.ScaleValue(i, j, d.Axis(2).DataTickLength)
+        d.Meta.AxisLoc(2) = d.Meta.AxisLoc(2) + MathHelper.Larger(i, j, d.Axis(2).DataTickLength)
 
         ' Half the line width is added because AxisLineLoc is taken as the line centre. CInt
         ' rounds halves to even, so widths 3 and 5 both add 2.
@@ -111,7 +111,7 @@ Partial Module KMPlotHelpers
         i = GeometryUtil.GetTic(d.Axis(3).TickMajor)
         j = GeometryUtil.GetTic(d.Axis(3).TickMinor)
         d.Axis(3).DataTickLength = 0
-        ir = ir + MathHelper.ScaleValue(i, j, d.Axis(3).DataTickLength)
+        ir = ir + MathHelper.Larger(i, j, d.Axis(3).DataTickLength)
 
         With d.Axis(3).Ref
             If .Active <> 0 Then
@@ -211,7 +211,7 @@ Partial Module KMPlotHelpers
 
         d.Axis(0).DataTickLength = 0
 
-        d.Meta.AxisLoc(0) = d.Meta.AxisLoc(0) + MathHelper.ScaleValue(i, j, d.Axis(0).DataTickLength)
+        d.Meta.AxisLoc(0) = d.Meta.AxisLoc(0) + MathHelper.Larger(i, j, d.Axis(0).DataTickLength)
 
         If d.Axis(0).Line.Active <> 0 Then d.Meta.AxisLoc(0) = CInt(d.Meta.AxisLoc(0) + d.Axis(0).Line.Group(0).Style.Width / 2)
 
@@ -229,7 +229,7 @@ Partial Module KMPlotHelpers
         i = GeometryUtil.GetTic(d.Axis(1).TickMajor)
         j = GeometryUtil.GetTic(d.Axis(1).TickMinor)
         d.Axis(1).DataTickLength = 0
-        jr = jr + MathHelper.ScaleValue(i, j, d.Axis(1).DataTickLength)
+        jr = jr + MathHelper.Larger(i, j, d.Axis(1).DataTickLength)
 
         If d.Axis(1).Line.Active <> 0 Then jr = CInt(jr + d.Axis(1).Line.Group(0).Style.Width / 2)
 

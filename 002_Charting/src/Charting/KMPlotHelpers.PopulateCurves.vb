@@ -940,9 +940,9 @@ Partial Module KMPlotHelpers
                         ' through the same transform, so their positions relative to each other
                         ' survive the rescale.
                         YMin = MathHelper.fmin(YMin, .YMinMax.Min)
-                        YMax = MathHelper.ScaleValue(YMax, .YMinMax.Max)
+                        YMax = MathHelper.Larger(YMax, .YMinMax.Max)
                         XMin = MathHelper.fmin(XMin, .XMinMax.Min)
-                        XMax = MathHelper.ScaleValue(XMax, .XMinMax.Max)
+                        XMax = MathHelper.Larger(XMax, .XMinMax.Max)
                     End With
                 Next Group
             Next DataIndex
@@ -968,7 +968,7 @@ Partial Module KMPlotHelpers
             ' bound replaces the source origin XMin and is also combined with the expanded target
             ' minimum.
             If KMPlot.DataBounds.XMin <> -1.7E+308 Then
-                ExXMin = MathHelper.ScaleValue(KMPlot.DataBounds.XMin, ExXMin)
+                ExXMin = MathHelper.Larger(KMPlot.DataBounds.XMin, ExXMin)
                 XMin = KMPlot.DataBounds.XMin
             End If
             If KMPlot.DataBounds.XMax <> -1.7E+308 Then
@@ -977,7 +977,7 @@ Partial Module KMPlotHelpers
             End If
 
             If KMPlot.DataBounds.YMin <> -1.7E+308 Then
-                ExYMin = MathHelper.ScaleValue(KMPlot.DataBounds.YMin, ExYMin)
+                ExYMin = MathHelper.Larger(KMPlot.DataBounds.YMin, ExYMin)
                 YMin = KMPlot.DataBounds.YMin
             End If
 
@@ -1033,9 +1033,9 @@ Partial Module KMPlotHelpers
                                 If .XYData(n).Upper <> -1.7E+308 Then .XYData(n).Upper = (.XYData(n).Upper - YMin) * Y + ExYMin
                                 If .XYData(n).Lower <> -1.7E+308 Then .XYData(n).Lower = (.XYData(n).Lower - YMin) * Y + ExYMin
                                 .XYData(n).X = MathHelper.fmin(.XYData(n).X, ExXMax)
-                                .XYData(n).X = MathHelper.ScaleValue(.XYData(n).X, ExXMin)
+                                .XYData(n).X = MathHelper.Larger(.XYData(n).X, ExXMin)
                                 .XYData(n).Y = MathHelper.fmin(.XYData(n).Y, ExYMax)
-                                .XYData(n).Y = MathHelper.ScaleValue(.XYData(n).Y, ExYMin)
+                                .XYData(n).Y = MathHelper.Larger(.XYData(n).Y, ExYMin)
                                 ' The bounds are limited only by reference values that are set. A
                                 ' bound left at -1.7E+308 is skipped here.
                                 If YMaxRef <> -1.7E+308 Then
@@ -1043,8 +1043,8 @@ Partial Module KMPlotHelpers
                                     .XYData(n).Lower = MathHelper.fmin(.XYData(n).Lower, YMaxRef)
                                 End If
                                 If YMinRef <> -1.7E+308 Then
-                                    .XYData(n).Upper = MathHelper.ScaleValue(.XYData(n).Upper, YMinRef)
-                                    .XYData(n).Lower = MathHelper.ScaleValue(.XYData(n).Lower, YMinRef)
+                                    .XYData(n).Upper = MathHelper.Larger(.XYData(n).Upper, YMinRef)
+                                    .XYData(n).Lower = MathHelper.Larger(.XYData(n).Lower, YMinRef)
                                 End If
                                 ' The ranges are rebuilt from the final values. Upper and Lower
                                 ' both feed CLMinMax, so it spans the whole band.

@@ -346,7 +346,7 @@ Partial Module KMPlotHelpers
         Dim LabelGr, LabelLn As Integer
         Dim Label As String
         If Legend.ShowGroupsInLegend = True Then
-            LnPerGr = MathHelper.ScaleValue(pNumGroups, ReportSettings.FlagAll)
+            LnPerGr = MathHelper.Larger(pNumGroups, ReportSettings.FlagAll)
             'last group labeled
             LabelGr = 0
             ' LabelGr ends as the last shown group index and LabelLn as the first. When no group

@@ -177,10 +177,10 @@ Partial Friend Module KMPlotHelpers
                         ' series do not widen the axes.
                         If ShowLine Or ShowData Then
                             X = p.LineData(iLine).Groups(iGroup).XMinMax.Max
-                            If X <> -1.7E+308 Then dMax = MathHelper.ScaleValue(dMax, X)
+                            If X <> -1.7E+308 Then dMax = MathHelper.Larger(dMax, X)
 
                             X = p.LineData(iLine).Groups(iGroup).YMinMax.Max
-                            If X <> -1.7E+308 Then zMax = MathHelper.ScaleValue(zMax, X)
+                            If X <> -1.7E+308 Then zMax = MathHelper.Larger(zMax, X)
 
                             X = p.LineData(iLine).Groups(iGroup).YMinMax.Min
                             If X <> -1.7E+308 Then zMin = MathHelper.MinPlot(zMin, X)
@@ -190,7 +190,7 @@ Partial Friend Module KMPlotHelpers
                         ' Band extents are gathered only when the band line or its shade is shown.
                         If ShowCL Then
                             X = p.LineData(iLine).Groups(iGroup).CLMinMax.Max
-                            If X <> -1.7E+308 Then cMaxY = MathHelper.ScaleValue(cMaxY, X)
+                            If X <> -1.7E+308 Then cMaxY = MathHelper.Larger(cMaxY, X)
                             X = p.LineData(iLine).Groups(iGroup).CLMinMax.Min
                             If X <> -1.7E+308 Then cMinY = MathHelper.MinPlot(cMinY, X)
                         End If
@@ -268,9 +268,9 @@ Partial Friend Module KMPlotHelpers
                     ' The band extents accumulate across lines and are folded into the data
                     ' extents after each line, so a shown band always widens the axis range.
                     If ShowCL Then
-                        dMax = MathHelper.ScaleValue(dMax, cMaxX)
+                        dMax = MathHelper.Larger(dMax, cMaxX)
                         dMin = MathHelper.MinPlot(dMin, cMinX)
-                        zMax = MathHelper.ScaleValue(zMax, cMaxY)
+                        zMax = MathHelper.Larger(zMax, cMaxY)
                         zMin = MathHelper.MinPlot(zMin, cMinY)
                     End If
                 Next iLine
@@ -346,7 +346,7 @@ Partial Friend Module KMPlotHelpers
                 If CalcExtraDataPnts Then
                     'reset the extra datapoints to a larger range
                     If L.DataBounds.XMin <> -1.7E+308 Then
-                        XMin = MathHelper.ScaleValue(L.DataBounds.XMin, L.Axis(3).Ref.Minimum)
+                        XMin = MathHelper.Larger(L.DataBounds.XMin, L.Axis(3).Ref.Minimum)
                         OrigMin = L.DataBounds.XMin
                     Else
                         XMin = L.Axis(3).Ref.Minimum
@@ -364,7 +364,7 @@ Partial Friend Module KMPlotHelpers
                     End If
 
                     If L.DataBounds.YMin <> -1.7E+308 Then
-                        YMin = MathHelper.ScaleValue(L.DataBounds.YMin, L.Axis(0).Ref.Minimum)
+                        YMin = MathHelper.Larger(L.DataBounds.YMin, L.Axis(0).Ref.Minimum)
                         OrigYMin = L.DataBounds.YMin
                     Else
                         YMin = L.Axis(0).Ref.Minimum

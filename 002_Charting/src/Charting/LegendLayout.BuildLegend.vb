@@ -216,12 +216,12 @@ Namespace Charting
                             Case 0
                                 Select Case ColumnNum
                                     Case 1
-                                        VertSpace = MathHelper.ScaleValue(tHeight1, SliceStruct.Radius * 2.8)
+                                        VertSpace = MathHelper.Larger(tHeight1, SliceStruct.Radius * 2.8)
                                     Case 2, 3
                                         VertSpace = Legend.MaxBoxHeight
                                 End Select
                             Case 1
-                                VertSpace = MathHelper.ScaleValue(tHeight1, SliceStruct.Radius * 2.8)
+                                VertSpace = MathHelper.Larger(tHeight1, SliceStruct.Radius * 2.8)
                         End Select
 
                         If IsNothing(Legend.Entry) Then

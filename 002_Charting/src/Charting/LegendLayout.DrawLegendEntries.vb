@@ -243,12 +243,12 @@ Partial Module LegendLayout
                         ' MaxBoxHeight, and passes 2 and 3 give every entry that largest height.
                         Select Case pass
                             Case 1
-                                entryHeight = CSng(MathHelper.ScaleValue(textHeight, (symbol.Radius * 2.8)))
+                                entryHeight = CSng(MathHelper.Larger(textHeight, (symbol.Radius * 2.8)))
                             Case 2, 3
                                 entryHeight = legend.MaxBoxHeight
                         End Select
                     Case Enums._VertSpacingType.Exact
-                        entryHeight = CSng(MathHelper.ScaleValue(textHeight, (symbol.Radius * 2.8)))
+                        entryHeight = CSng(MathHelper.Larger(textHeight, (symbol.Radius * 2.8)))
                 End Select
 
                 'initialize entry array

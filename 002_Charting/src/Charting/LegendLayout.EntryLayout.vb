@@ -52,7 +52,7 @@ Partial Module LegendLayout
         ReDim layout.MaxColHeight(legend.NumEntries)
 
         usableWidth = availableWidth - legend.MarginInside(1) - legend.MarginInside(0) - legend.Margin(0) - legend.Margin(1)
-        usableWidth = MathHelper.ScaleValue(usableWidth, legend.TWidthTitle)
+        usableWidth = MathHelper.Larger(usableWidth, legend.TWidthTitle)
         ' Starting from the title width keeps the legend at least as wide as its title, even when
         ' every row is narrower.
         maxWidth = legend.TWidthTitle
@@ -232,7 +232,7 @@ Partial Module LegendLayout
 
         For col As Integer = 1 To layout.NumColumns
             colWidth = layout.MaxSymWidth(col) + layout.MaxTextWidth(col) + legend.MarginInsideBetweenSymText
-            colWidth = MathHelper.ScaleValue(colWidth, layout.MaxTitleWidth(col))
+            colWidth = MathHelper.Larger(colWidth, layout.MaxTitleWidth(col))
             If layout.CumHort(col) < colWidth Then
                 layout.CumHort(col) = colWidth
             End If
@@ -272,7 +272,7 @@ Partial Module LegendLayout
             Next row
         Next col
 
-        legend.Width = CInt(MathHelper.ScaleValue(legend.TWidthTitle, layout.CumHort(layout.NumColumns)) + legend.MarginInside(1) + legend.MarginInside(0))
+        legend.Width = CInt(MathHelper.Larger(legend.TWidthTitle, layout.CumHort(layout.NumColumns)) + legend.MarginInside(1) + legend.MarginInside(0))
         legend.Height = CInt(legend.MarginInside(3) + legend.MarginInside(2) + legend.THeightTitle + layout.MaxHeight)
 
     End Sub
@@ -664,15 +664,15 @@ Partial Module LegendLayout
             Select Case legend.VertSpacingType
                 Case 0
                     If pass = 1 Then
-                        boxHeight = MathHelper.ScaleValue(textHeight, .LineWidth * 1.2)
+                        boxHeight = MathHelper.Larger(textHeight, .LineWidth * 1.2)
                     Else
-                        boxHeight = MathHelper.ScaleValue(legend.MaxBoxHeight, .LineWidth * 1.2)
+                        boxHeight = MathHelper.Larger(legend.MaxBoxHeight, .LineWidth * 1.2)
                     End If
                 Case 1
-                    boxHeight = MathHelper.ScaleValue(textHeight, .LineWidth * 1.2)
+                    boxHeight = MathHelper.Larger(textHeight, .LineWidth * 1.2)
             End Select
             If hasSymbol And (pass = 1 Or legend.VertSpacingType = 1) Then
-                boxHeight = MathHelper.ScaleValue(boxHeight, symbol.Radius * 2.8)
+                boxHeight = MathHelper.Larger(boxHeight, symbol.Radius * 2.8)
             End If
 
             If legend.Entry Is Nothing Then ReDim legend.Entry(10)

@@ -236,7 +236,7 @@ Partial Module LegendLayout
                     Select Case pass
                         Case 1
 
-                            boxHeight = MathHelper.ScaleValue(textHeight, symbol.Radius * 2.8)
+                            boxHeight = MathHelper.Larger(textHeight, symbol.Radius * 2.8)
 
                         Case 2, 3
                             ' Passes 2 and 3 use the tallest box found earlier, so equal spacing
@@ -245,7 +245,7 @@ Partial Module LegendLayout
                     End Select
                 Case 1  'Fixed spacing, use the spacing as set or default
                     'Find the maximum height of the text box or the symbol, whichever is larger
-                    boxHeight = MathHelper.ScaleValue(textHeight, symbol.Radius * 2.8)
+                    boxHeight = MathHelper.Larger(textHeight, symbol.Radius * 2.8)
 
             End Select
 

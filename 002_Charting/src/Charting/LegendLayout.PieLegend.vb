@@ -322,12 +322,12 @@ Partial Module LegendLayout
                         Case 0
                             Select Case ID
                                 Case 1
-                                    FH1 = CSng(MathHelper.ScaleValue(FH, SSS.Radius * 2.8))
+                                    FH1 = CSng(MathHelper.Larger(FH, SSS.Radius * 2.8))
                                 Case 2, 3
                                     FH1 = L.MaxBoxHeight
                             End Select
                         Case 1
-                            FH1 = CSng(MathHelper.ScaleValue(FH, SSS.Radius * 2.8))
+                            FH1 = CSng(MathHelper.Larger(FH, SSS.Radius * 2.8))
                     End Select
 
                     ' The array grows ten slots past the needed index, so it is not reallocated on
@@ -548,7 +548,7 @@ Partial Module LegendLayout
                     Call TextMeasurer.MeasureText(LT, T1, Y1, G)
                 Case 3
                     Call TextMeasurer.MeasureText(LT, T1, Y1, G)
-                    T1 = MathHelper.ScaleValue(L.Width - L.MarginInside(0) - L.MarginInside(1), L.TWidthTitle)
+                    T1 = MathHelper.Larger(L.Width - L.MarginInside(0) - L.MarginInside(1), L.TWidthTitle)
                     Call AxisRangeCalculator.DrawText(LT, T1, Y1, CInt(L.Left + L.HortPosition), L.VertPosition, 1, G)
             End Select
             ' Every pass advances VertPosition by the same amounts, so the titles end at the same
@@ -562,12 +562,12 @@ Partial Module LegendLayout
                     Call TextMeasurer.MeasureText(LT1, T1, Y1, G)
                     ' The second title adds its height and margins to the first title's total.
                     L.THeightTitle = L.THeightTitle + (Y1 + LT1.MarginAbove(LT1.LayType) + LT1.MarginBelow(LT1.LayType))
-                    L.TWidthTitle = MathHelper.ScaleValue(T1, L.TWidthTitle)
+                    L.TWidthTitle = MathHelper.Larger(T1, L.TWidthTitle)
                 Case 2
                     Call TextMeasurer.MeasureText(LT1, T1, Y1, G)
                 Case 3
                     Call TextMeasurer.MeasureText(LT1, T1, Y1, G)
-                    T1 = MathHelper.ScaleValue(L.Width - L.MarginInside(0) - L.MarginInside(1), L.TWidthTitle)
+                    T1 = MathHelper.Larger(L.Width - L.MarginInside(0) - L.MarginInside(1), L.TWidthTitle)
                     Call AxisRangeCalculator.DrawText(LT1, T1, Y1, CInt(L.Left + L.HortPosition), L.VertPosition, 1, G)
             End Select
             L.VertPosition = CInt(L.VertPosition + (Y1 + LT1.MarginBelow(LT1.LayType)))

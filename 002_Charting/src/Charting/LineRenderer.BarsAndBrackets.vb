@@ -10,7 +10,7 @@ Partial Module LineRenderer
         Dim height As Integer, box As ChartStructures.LinePointsStructure, left As Integer, top As Integer, linePen As New System.Drawing.Pen(System.Drawing.Color.Black, 1), length As Integer
 
 
-        height = MathHelper.ScaleValue(Math.Abs(leftY - topY), Math.Abs(rightY - topY)) 'arrow height
+        height = MathHelper.Larger(Math.Abs(leftY - topY), Math.Abs(rightY - topY)) 'arrow height
         length = Math.Abs(x2 - x1) 'length
         left = MathHelper.GetMinimum(x1, x2) 'get x position according to increment
         top = MathHelper.GetMinimum(topY, leftY, rightY) 'get y position according to increment

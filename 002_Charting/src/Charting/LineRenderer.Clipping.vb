@@ -297,11 +297,11 @@ Partial Module LineRenderer
                 Dim clipRect As RectangleF
                 Dim height, width As Single
                 Dim left As Single = MathHelper.MinValue(meta.AxisLoc(0), meta.AxisLoc(1))
-                Dim right As Single = MathHelper.ScaleValue(meta.AxisLoc(0), meta.AxisLoc(1))
+                Dim right As Single = MathHelper.Larger(meta.AxisLoc(0), meta.AxisLoc(1))
                 Dim top As Single = MathHelper.MinValue(meta.AxisLoc(3), meta.AxisLoc(2))
-                Dim bottom As Single = MathHelper.ScaleValue(meta.AxisLoc(3), meta.AxisLoc(2))
-                height = MathHelper.ScaleValue(bottom - top, 1.0F)
-                width = MathHelper.ScaleValue(right - left, 1.0F)
+                Dim bottom As Single = MathHelper.Larger(meta.AxisLoc(3), meta.AxisLoc(2))
+                height = MathHelper.Larger(bottom - top, 1.0F)
+                width = MathHelper.Larger(right - left, 1.0F)
                 clipRect = New RectangleF(left, top, width, height)
                 g.SetClip(clipRect)
         End Select

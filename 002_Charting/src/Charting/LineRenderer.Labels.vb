@@ -142,11 +142,11 @@ Partial Module LineRenderer
             Dim minH As Single = MathHelper.MinValue(meta.AxisLoc(0), _
                                                      meta.AxisLoc(1))
 
-            Dim maxH As Single = MathHelper.ScaleValue(meta.AxisLoc(0), _
+            Dim maxH As Single = MathHelper.Larger(meta.AxisLoc(0), _
                                                        meta.AxisLoc(1))
             Dim minV As Single = MathHelper.MinValue(meta.AxisLoc(3), _
                                                      meta.AxisLoc(2))
-            Dim maxV As Single = MathHelper.ScaleValue(meta.AxisLoc(3), _
+            Dim maxV As Single = MathHelper.Larger(meta.AxisLoc(3), _
                                                        meta.AxisLoc(2))
 
             Dim locationH As Double
@@ -250,7 +250,7 @@ Partial Module LineRenderer
                 Case _LabelPosition.Top
                     If horizontal = True Then
                         intV = (rect.Left + rect.Right) / 2 + sngHtext * 0.1
-                        intH = MathHelper.ScaleValue(rect.Top, rect.Bottom) - sngWtext * 0.5
+                        intH = MathHelper.Larger(rect.Top, rect.Bottom) - sngWtext * 0.5
                     Else
                         intH = (rect.Left + rect.Right) / 2
                         intV = MathHelper.MinValue(rect.Top, rect.Bottom) + sngHtext * 0.6
@@ -262,7 +262,7 @@ Partial Module LineRenderer
                         intH = MathHelper.MinValue(rect.Top, rect.Bottom) + sngWtext * 0.5
                     Else
                         intH = (rect.Left + rect.Right) / 2
-                        intV = MathHelper.ScaleValue(rect.Top, rect.Bottom) - sngHtext * 0.6
+                        intV = MathHelper.Larger(rect.Top, rect.Bottom) - sngHtext * 0.6
                     End If
 
             End Select

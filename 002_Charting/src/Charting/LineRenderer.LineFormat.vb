@@ -77,11 +77,11 @@ Partial Module LineRenderer
                     lineFill.Bounds.Y = CSng(MathHelper.MinValue(points.Y1, points.Y2) - (capScale / 2) - 0.5)
                     lineFill.Bounds.Height = capScale + 1
                 Else
-                    ' With arrows the band height comes from ScaleValue of both cap widths, split
+                    ' With arrows the band height comes from Larger of both cap widths, split
                     ' evenly above and below the line.
-                    lineFill.Bounds.Y = CSng(MathHelper.MinValue(points.Y1, points.Y2) - (MathHelper.ScaleValue(beginCap.CapWidth, endCap.CapWidth) / 2 * capScale) - 0.5)
+                    lineFill.Bounds.Y = CSng(MathHelper.MinValue(points.Y1, points.Y2) - (MathHelper.Larger(beginCap.CapWidth, endCap.CapWidth) / 2 * capScale) - 0.5)
                     '* and height
-                    lineFill.Bounds.Height = MathHelper.ScaleValue(beginCap.CapWidth, endCap.CapWidth) * capScale + 1
+                    lineFill.Bounds.Height = MathHelper.Larger(beginCap.CapWidth, endCap.CapWidth) * capScale + 1
                 End If
             Case 5
                 '* draw box
@@ -98,7 +98,7 @@ Partial Module LineRenderer
                 capScale = GeometryUtil.GetCapScale(penCap.LCType, styleInfo.Width)
                 Call GeometryUtil.GetCapOffsets(beginCap.CapLength, endCap.CapLength, beginLength, endLength)
                 '* set up fill bounding rectangle
-                halfWidth = MathHelper.ScaleValue(beginCap.CapWidth, endCap.CapWidth) / 2
+                halfWidth = MathHelper.Larger(beginCap.CapWidth, endCap.CapWidth) / 2
                 ' Half width never drops below 1, so a box with no arrows still gets a band of at
                 ' least capScale around its edges.
                 If halfWidth <= 0 Then halfWidth = 1
@@ -134,8 +134,8 @@ Partial Module LineRenderer
                     lineFill.Bounds.X = CSng(MathHelper.MinValue(points.X1, points.X2) - (capScale / 2) - 0.5)
                     lineFill.Bounds.Width = capScale + 1
                 Else
-                    lineFill.Bounds.X = CSng(MathHelper.MinValue(points.X1, points.X2) - (MathHelper.ScaleValue(beginCap.CapWidth, endCap.CapWidth) / 2 * capScale) - 0.5)
-                    lineFill.Bounds.Width = MathHelper.ScaleValue(beginCap.CapWidth, endCap.CapWidth) * capScale + 1
+                    lineFill.Bounds.X = CSng(MathHelper.MinValue(points.X1, points.X2) - (MathHelper.Larger(beginCap.CapWidth, endCap.CapWidth) / 2 * capScale) - 0.5)
+                    lineFill.Bounds.Width = MathHelper.Larger(beginCap.CapWidth, endCap.CapWidth) * capScale + 1
                 End If
             ' Also turned by 90 degrees, but sized from the BX/BY corners instead of the line's
             ' end points.
@@ -155,7 +155,7 @@ Partial Module LineRenderer
                 '* get pen cap scaling factor
                 capScale = GeometryUtil.GetCapScale(penCap.LCType, styleInfo.Width)
 
-                capWidth = MathHelper.ScaleValue(beginCap.CapWidth, endCap.CapWidth)
+                capWidth = MathHelper.Larger(beginCap.CapWidth, endCap.CapWidth)
                 ' A cap width of zero or less counts as 1, so the fill is never narrower than
                 ' capScale plus margin.
                 If capWidth <= 0 Then capWidth = 1

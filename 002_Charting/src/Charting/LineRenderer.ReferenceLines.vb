@@ -174,11 +174,11 @@ Namespace Charting
             Dim oldClip As RectangleF = gr.ClipBounds
             Dim plotHeight As Single, plotWidth As Single
             Dim plotLeft As Single = MathHelper.MinValue(meta.AxisLoc(0), meta.AxisLoc(1))
-            Dim plotRight As Single = MathHelper.ScaleValue(meta.AxisLoc(0), meta.AxisLoc(1))
+            Dim plotRight As Single = MathHelper.Larger(meta.AxisLoc(0), meta.AxisLoc(1))
             Dim plotTop As Single = MathHelper.MinValue(meta.AxisLoc(3), meta.AxisLoc(2))
-            Dim plotBottom As Single = MathHelper.ScaleValue(meta.AxisLoc(3), meta.AxisLoc(2))
-            plotHeight = MathHelper.ScaleValue(plotBottom - plotTop, 1.0F)
-            plotWidth = MathHelper.ScaleValue(plotRight - plotLeft, 1.0F)
+            Dim plotBottom As Single = MathHelper.Larger(meta.AxisLoc(3), meta.AxisLoc(2))
+            plotHeight = MathHelper.Larger(plotBottom - plotTop, 1.0F)
+            plotWidth = MathHelper.Larger(plotRight - plotLeft, 1.0F)
             plotArea = New RectangleF(plotLeft, plotTop, plotWidth, plotHeight)
             ' The plot-area clip and the segment clipping below both keep active lines inside the
             ' plot rectangle.

@@ -72,7 +72,7 @@ Partial Module LineRenderer
 		Dim lpoints As LinePointsStructure
 		Dim linet As LineStructure
 		Dim Pen1 As System.Drawing.Pen
-		Pen1 = New System.Drawing.Pen(System.Drawing.Color.Black, MathHelper.ScaleValue(LineData.Group(0).Style.Width, 1))
+		Pen1 = New System.Drawing.Pen(System.Drawing.Color.Black, MathHelper.Larger(LineData.Group(0).Style.Width, 1))
 
 		Dim bmp As System.Drawing.Bitmap
 		bmp = New System.Drawing.Bitmap(CInt(PicScaleWidth), CInt(PicScaleHeight))
@@ -138,7 +138,7 @@ Partial Module LineRenderer
 		bp = PicScaleWidth / 6
 		Dim lpoints As LinePointsStructure
 		Dim Pen1 As System.Drawing.Pen
-		Pen1 = New System.Drawing.Pen(System.Drawing.Color.Black, MathHelper.ScaleValue(LineData.Style.Width, 1))
+		Pen1 = New System.Drawing.Pen(System.Drawing.Color.Black, MathHelper.Larger(LineData.Style.Width, 1))
 
 		Dim bmp As System.Drawing.Bitmap
 		bmp = New System.Drawing.Bitmap(CInt(PicScaleWidth), CInt(PicScaleHeight))
@@ -387,10 +387,10 @@ Partial Module LineRenderer
 		Dim MinMax As ContourSet
 		ClipPolygonToBounds(NumberOfVertices, xvertices, yvertices, -1.7E+308, -1.7E+308, -1.7E+308, -1.7E+308, MetaType, MinMax)
 		With lpoints
-			.BX1 = MathHelper.ScaleValue(MinMax.Bounds.XMin, MathHelper.MinValue(MetaType.AxisLoc(0), MetaType.AxisLoc(1)))
-			.BY1 = MathHelper.ScaleValue(MinMax.Bounds.YMin, MathHelper.MinValue(MetaType.AxisLoc(3), MetaType.AxisLoc(2)))
-			.BX2 = MathHelper.MinValue(MinMax.Bounds.XMax, MathHelper.ScaleValue(MetaType.AxisLoc(0), MetaType.AxisLoc(1)))
-			.BY2 = MathHelper.MinValue(MinMax.Bounds.YMax, MathHelper.ScaleValue(MetaType.AxisLoc(3), MetaType.AxisLoc(2)))
+			.BX1 = MathHelper.Larger(MinMax.Bounds.XMin, MathHelper.MinValue(MetaType.AxisLoc(0), MetaType.AxisLoc(1)))
+			.BY1 = MathHelper.Larger(MinMax.Bounds.YMin, MathHelper.MinValue(MetaType.AxisLoc(3), MetaType.AxisLoc(2)))
+			.BX2 = MathHelper.MinValue(MinMax.Bounds.XMax, MathHelper.Larger(MetaType.AxisLoc(0), MetaType.AxisLoc(1)))
+			.BY2 = MathHelper.MinValue(MinMax.Bounds.YMax, MathHelper.Larger(MetaType.AxisLoc(3), MetaType.AxisLoc(2)))
 			.X1 = .BX1
 			.X2 = .BX2
 			.Y1 = .BY1

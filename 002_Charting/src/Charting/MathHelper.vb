@@ -13,7 +13,7 @@ Namespace Charting
 #Region "Minimum and maximum"
 
         ''' <summary>The larger of two values.</summary>
-        Public Function ScaleValue(ByVal a As Double, ByVal b As Double) As Double
+        Public Function Larger(ByVal a As Double, ByVal b As Double) As Double
             If a > b Then Return a Else Return b
         End Function
 
@@ -244,17 +244,17 @@ Namespace Charting
 
         ''' <summary>The larger of two values.</summary>
         Public Function Max(ByVal a As Double, ByVal b As Double) As Double
-            Return ScaleValue(a, b)
+            Return Larger(a, b)
         End Function
 
         ''' <summary>The larger of two values.</summary>
         Public Function MaxValue(ByVal a As Double, ByVal b As Double) As Double
-            Return ScaleValue(a, b)
+            Return Larger(a, b)
         End Function
 
         ''' <summary>The larger of two values.</summary>
         Public Function ScaleValueUp(ByVal a As Double, ByVal b As Double) As Double
-            Return ScaleValue(a, b)
+            Return Larger(a, b)
         End Function
 
         ''' <summary>The larger of two integers.</summary>

@@ -133,8 +133,8 @@ Friend Module ParetoChartRenderer
                     chart.Axis(chart.Meta.HiNum).Ref.MinPlot = 0.0#
                 End If
 
-                chart.BD.NumGroups = MathHelper.ScaleValue(source.SPL.NumGroups, 1)
-                chart.BD.NumGrp1s = MathHelper.ScaleValue(source.SPL.NumGrp1s, 1)
+                chart.BD.NumGroups = MathHelper.Larger(source.SPL.NumGroups, 1)
+                chart.BD.NumGrp1s = MathHelper.Larger(source.SPL.NumGrp1s, 1)
                 chart.BD.NumGrp2s = 1
                 ReDim chart.BD.GroupName(chart.BD.NumGroups)
                 ReDim chart.BD.Grp1Name(chart.BD.NumGrp1s)
@@ -343,7 +343,7 @@ Friend Module ParetoChartRenderer
                     Case _ParetoScale.Individual
                         numMax = maxValue
                     Case _ParetoScale.Cumulative
-                        numMax = MathHelper.ScaleValue(chart.BD.Sum(chart.BD.NumGrp1s, 0), chart.BD.Sum(1, 0))
+                        numMax = MathHelper.Larger(chart.BD.Sum(chart.BD.NumGrp1s, 0), chart.BD.Sum(1, 0))
                 End Select
 
                 numMin = 0.0#
@@ -801,10 +801,10 @@ Friend Module ParetoChartRenderer
             End If
             barMid = CInt(barStart + barWidth / 2)
             ' NumGrp2s is 1, so subWidth starts equal to barWidth. Example: barWidth 80 with
-            ' GapSubgroup 10 gives gap 4 on each side and 80 - 8 = 72 passed to ScaleValue.
+            ' GapSubgroup 10 gives gap 4 on each side and 80 - 8 = 72 passed to Larger.
             subWidth = CInt(barWidth / chart.BD.NumGrp2s)
             gap = CInt(subWidth * chart.GapSubgroup / 100 / 2)
-            subWidth = MathHelper.ScaleValue(subWidth - gap * 2, 1)
+            subWidth = MathHelper.Larger(subWidth - gap * 2, 1)
             For subgroup = 1 To 1
                 ' These values are saved before this bar overwrites them. Stacked bars and labels
                 ' use them as the lower end.
@@ -1149,7 +1149,7 @@ Friend Module ParetoChartRenderer
             Case _ParetoScale.Individual
                 maxValue = peakValue
             Case _ParetoScale.Cumulative
-                maxValue = MathHelper.ScaleValue(sums(numGroups, 0), sums(1, 0))
+                maxValue = MathHelper.Larger(sums(numGroups, 0), sums(1, 0))
         End Select
 
     End Sub

@@ -116,7 +116,7 @@ Namespace Charting
 						Case True
 							Select Case lowValue = 0.0#
 								Case True
-									highValue = MathHelper.ScaleValue(1.0#, Math.Abs(highValue))
+									highValue = MathHelper.Larger(1.0#, Math.Abs(highValue))
 								Case False
 									highValue = lowValue + Math.Abs(lowValue)
 							End Select
@@ -145,7 +145,7 @@ Namespace Charting
 							If lowValue = highValue Then
 								Select Case lowValue = 0.0#
 									Case True
-										highValue = MathHelper.ScaleValue(1.0#, Math.Abs(highValue))
+										highValue = MathHelper.Larger(1.0#, Math.Abs(highValue))
 									Case False
 										highValue = lowValue + Math.Abs(lowValue)
 								End Select

@@ -101,7 +101,7 @@ Partial Friend Module ReportWriter3
             EquivTest.PValue2 = -1.7E+308
         End If
 
-        EquivTest.PValue = MathHelper.ScaleValue(EquivTest.PValue1, EquivTest.PValue2)
+        EquivTest.PValue = MathHelper.Larger(EquivTest.PValue1, EquivTest.PValue2)
 
         ' Equivalence requires both limits inside [LowBound, UpBound], and a limit equal to a
         ' bound counts as inside. If either limit is missing, text 152145 is used and MinBound
@@ -112,7 +112,7 @@ Partial Friend Module ReportWriter3
             Else
                 EquivTest.Decision = StringTable2.GetText(275732)
             End If
-            EquivTest.MinBound = MathHelper.ScaleValue(Math.Abs(EquivTest.ConfidenceLimit.Lower), Math.Abs(EquivTest.ConfidenceLimit.Upper))
+            EquivTest.MinBound = MathHelper.Larger(Math.Abs(EquivTest.ConfidenceLimit.Lower), Math.Abs(EquivTest.ConfidenceLimit.Upper))
         Else
             EquivTest.Decision = StringTable2.GetText(152145)
             EquivTest.MinBound = -1.7E+308

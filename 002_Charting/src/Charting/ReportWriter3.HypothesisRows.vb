@@ -441,14 +441,14 @@ Partial Module ReportWriter3
 
                 If (side = 0) Then
                     startValue = MathHelper.LimitValue(rangeA, rangeB)
-                    endValue = MathHelper.ScaleValue(rangeA, rangeB)
+                    endValue = MathHelper.Larger(rangeA, rangeB)
                     ' stepSize is positive on side 0 and negative on side 1, so delta rises in the
                     ' lower pass and falls in the upper. For example, start -0.5, end -0.1 and
                     ' NumBins 5 give steps of 0.1. A NumBins of 1 makes the divisor zero.
                     stepSize = Math.Abs(endValue - startValue) / (score.NumBins - 1.0#)
                 Else
                     endValue = MathHelper.LimitValue(rangeA, rangeB)
-                    startValue = MathHelper.ScaleValue(rangeA, rangeB)
+                    startValue = MathHelper.Larger(rangeA, rangeB)
                     stepSize = ((-Math.Abs((endValue - startValue))) / (score.NumBins - 1.0#))
                 End If
 
@@ -467,7 +467,7 @@ Partial Module ReportWriter3
                         AppHelpers.Tick()
                     End If
 
-                    lowLimit = MathHelper.ScaleValue(0.0#, -(delta))
+                    lowLimit = MathHelper.Larger(0.0#, -(delta))
                     highLimit = MathHelper.LimitValue(1.0#, (1.0# - delta))
 
                     Select Case side

@@ -131,14 +131,14 @@ BBLab1:
 
             If S = 0 Then
                 StartR = MathHelper.MinValue(X2, X1)
-                EndR = MathHelper.ScaleValue(X2, X1)
+                EndR = MathHelper.Larger(X2, X1)
                 ' NumBins must be at least 2. For example, StartR 0, EndR 1 and NumBins 11 give
                 ' DeltaT = 0.1.
                 DeltaT = Math.Abs(EndR - StartR) / (RENLEVO_Beta.NumBins - 1.0#)
             Else
                 ' S = 1 scans from the upper end downward, so DeltaT is negative.
                 EndR = MathHelper.MinValue(X2, X1)
-                StartR = MathHelper.ScaleValue(X2, X1)
+                StartR = MathHelper.Larger(X2, X1)
                 DeltaT = -Math.Abs(EndR - StartR) / (RENLEVO_Beta.NumBins - 1.0#)
             End If
 
@@ -438,7 +438,7 @@ BBLab1:
 
         MidPoint = (A + B) / 2.0#
         Values1 = MathHelper.MinValue(A, B)
-        Values2 = MathHelper.ScaleValue(A, B)
+        Values2 = MathHelper.Larger(A, B)
         V = MidPoint
         W = V
         X = V
@@ -583,7 +583,7 @@ ParabolicInterpolationSuccess:
         Dim Y As Double
         Dim Upper As Double
         Dim Lower As Double = MathHelper.MinValue(A, B)
-        Upper = MathHelper.ScaleValue(A, B)
+        Upper = MathHelper.Larger(A, B)
         Range = Upper - Lower
 
         ' Wider intervals get more points: over 1 gives 15, over 0.5 gives 10, otherwise 5. Both
@@ -774,7 +774,7 @@ ParabolicInterpolationSuccess:
 
         MidPoint = (A + B) / 2.0#
         Values1 = MathHelper.MinValue(A, B)
-        Values2 = MathHelper.ScaleValue(A, B)
+        Values2 = MathHelper.Larger(A, B)
         V = MidPoint
         W = V
         X = V

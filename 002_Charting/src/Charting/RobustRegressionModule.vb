@@ -14,7 +14,7 @@ Module RobustRegressionModule
         Dim Skip_array() As Integer
 
         Dim MaxPasses As Integer
-        k = MathHelper.ScaleValue(d.Rob.iter - 1, 0)
+        k = MathHelper.Larger(d.Rob.iter - 1, 0)
 
         ' Initialize Some Matrix and Arrays
         d.BuiltFlag = 0

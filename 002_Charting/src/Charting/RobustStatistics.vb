@@ -346,7 +346,7 @@ Partial Module RobustStatistics
         Next index
         locationNumerator = _
             locationNumerator * state.SampleSize
-        locationDenominator = locationDenominator * MathHelper.ScaleValue( _
+        locationDenominator = locationDenominator * MathHelper.Larger( _
                 1.0#, locationDenominator - 1.0#)
         ' locationScale comes from the LocationTuning sums. scaleEstimate repeats the step with
         ' the ScaleTuning sums, and both feed the width of the bounds.
@@ -354,7 +354,7 @@ Partial Module RobustStatistics
             * scaleUnit * Math.Sqrt(locationNumerator / locationDenominator)
         scaleNumerator = _
             scaleNumerator * state.SampleSize
-        scaleDenominator = scaleDenominator * MathHelper.ScaleValue( _
+        scaleDenominator = scaleDenominator * MathHelper.Larger( _
                 1.0#, scaleDenominator - 1.0#)
         Dim scaleEstimate As Double = state.ScaleTuning _
             * scaleUnit * Math.Sqrt(scaleNumerator / scaleDenominator)
@@ -438,7 +438,7 @@ Partial Module RobustStatistics
                         finalDenominator + oneMinus * (1.0# - 5.0# * uSquared)
             End If
         Next index
-        finalDenominator = finalDenominator * MathHelper.ScaleValue(1.0#, finalDenominator - 1.0#)
+        finalDenominator = finalDenominator * MathHelper.Larger(1.0#, finalDenominator - 1.0#)
         Dim finalScale As Double = _
                 state.LocationTuning * locationScale * Math.Sqrt(finalNumerator / finalDenominator)
         ' The two scales add in quadrature: 3 and 4 give 5.
