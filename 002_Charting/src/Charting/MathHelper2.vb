@@ -1380,16 +1380,6 @@ Namespace Charting
 
 #Region "t and F under the names of the equivalence and band code"
 
-        ''' <summary>Student t lower tail (same as TCdf); the second argument is the degrees of freedom.</summary>
-        Public Function ScaleValue(ByVal t As Double, ByVal df As Double) As Double
-            Return TCdf(t, df)
-        End Function
-
-        ''' <summary>t quantile (same as InverseT).</summary>
-        Public Function ScaleRatio(ByVal p As Double, ByVal df As Double) As Double
-            Return InverseT(p, df)
-        End Function
-
         ''' <summary>t quantile (same as InverseT).</summary>
         Public Function FractP(ByVal p As Double, ByVal df As Double) As Double
             Return InverseT(p, df)

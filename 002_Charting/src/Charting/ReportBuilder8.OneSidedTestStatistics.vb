@@ -40,10 +40,10 @@ Partial Friend NotInheritable Class ReportBuilder8
         LowerStep = (AverageHigh - AverageLow - Baseline) / EndRange.Ceiling
         BottomStep = (AverageHigh - AverageLow - LowerMarginValue) / EndRange.Ceiling
 
-        LowerBound = MathHelper2.ScaleValue(-LowerStep, EndRange.Increment)
-        EndPosition = MathHelper2.ScaleValue(BottomStep, EndRange.Increment)
+        LowerBound = MathHelper2.TailProbability(-LowerStep, EndRange.Increment)
+        EndPosition = MathHelper2.TailProbability(BottomStep, EndRange.Increment)
         RangeDelta = Math.Abs(LowerBound - EndPosition)
-        Threshold = Math.Abs(MathHelper2.ScaleRatio(Ratio, EndRange.Increment))
+        Threshold = Math.Abs(MathHelper2.CriticalValue(Ratio, EndRange.Increment))
 
         ' The array is used from index 1, so slots 0 and 7 stay empty.
         FormatArgs = New Object(7) {}
