@@ -27,27 +27,27 @@ Namespace Charting
             AverageLow = (Cells(1).Items(1).Mean + Cells(2).Items(2).Mean) / 2
 
             ' When Index is nonzero, both margins are percentages of the averaged mean. For
-            ' example, an average of 50 with LowerMarginPercent 20 gives 10, and BottomPercent -20
+            ' example, an average of 50 with UpperLimitInput 20 gives 10, and LowerLimitInput -20
             ' gives -10. Otherwise the percentages are used directly as absolute margins.
             If Index <> 0 Then
-                LowerMarginValue = AverageLow * (LowerMarginPercent / 100)
-                Baseline = AverageLow * (BottomPercent / 100)
+                UpperEquivalenceLimit = AverageLow * (UpperLimitInput / 100)
+                LowerEquivalenceLimit = AverageLow * (LowerLimitInput / 100)
             Else
-                LowerMarginValue = LowerMarginPercent
-                Baseline = BottomPercent
+                UpperEquivalenceLimit = UpperLimitInput
+                LowerEquivalenceLimit = LowerLimitInput
             End If
 
             ' ReDim clears FormatArgs. Only slots 1 to 6 are used.
             ReDim FormatArgs(7)
             FormatArgs(1) = StringTable2.GetText(856531)
-            FormatArgs(2) = FormatHelpers.FormatNumber(Baseline, FactorName)
+            FormatArgs(2) = FormatHelpers.FormatNumber(LowerEquivalenceLimit, FactorName)
             FormatArgs(3) = FormatHelpers.FormatNumber(EndRange.LowerLimit, FactorName)
             FormatArgs(4) = FormatHelpers.FormatNumber(EndRange.UpperLimit, FactorName)
-            FormatArgs(5) = FormatHelpers.FormatNumber(LowerMarginValue, FactorName)
-            ' Equivalence is declared only when Baseline is strictly below the lower confidence
-            ' limit and LowerMarginValue strictly above the upper one. A limit that equals a bound
+            FormatArgs(5) = FormatHelpers.FormatNumber(UpperEquivalenceLimit, FactorName)
+            ' Equivalence is declared only when LowerEquivalenceLimit is strictly below the lower confidence
+            ' limit and UpperEquivalenceLimit strictly above the upper one. A limit that equals a bound
             ' gives the non-equivalent text.
-            If Baseline < EndRange.LowerLimit And LowerMarginValue > EndRange.UpperLimit Then
+            If LowerEquivalenceLimit < EndRange.LowerLimit And UpperEquivalenceLimit > EndRange.UpperLimit Then
                 FormatArgs(6) = StringTable2.GetText(275725)
                 FirstRow = 1
             Else
@@ -60,13 +60,13 @@ Namespace Charting
             ' FormatArgs is overwritten slot by slot, so every slot written for the first row must
             ' be set again here.
             FormatArgs(1) = StringTable2.GetText(856558)
-            FormatArgs(2) = FormatHelpers.FormatNumber(Baseline, FactorName)
+            FormatArgs(2) = FormatHelpers.FormatNumber(LowerEquivalenceLimit, FactorName)
             FormatArgs(3) = FormatHelpers.FormatNumber(-Slack, FactorName)
             FormatArgs(4) = FormatHelpers.FormatNumber(Slack, FactorName)
-            FormatArgs(5) = FormatHelpers.FormatNumber(LowerMarginValue, FactorName)
+            FormatArgs(5) = FormatHelpers.FormatNumber(UpperEquivalenceLimit, FactorName)
             ' This second comparison tests the same margins against a symmetric interval of plus
             ' or minus Slack instead of the confidence limits.
-            If Baseline < -Slack And LowerMarginValue > Slack Then
+            If LowerEquivalenceLimit < -Slack And UpperEquivalenceLimit > Slack Then
                 FormatArgs(6) = StringTable2.GetText(275725)
                 LastRow = 1
             Else
@@ -101,8 +101,8 @@ Namespace Charting
                 _footnotes(1) = FormatHelpers.AddField(_footnotes(1), StringTable2.GetText(533850), FormatHelpers.FormatNumber(Ratio, GroupName), "")
                 _footnotes(1) = FormatHelpers.AddField(_footnotes(1), StringTable2.GetText(857450), FormatHelpers.FormatNumber(EndRange.LowerLimit, FactorName), "")
                 _footnotes(1) = FormatHelpers.AddField(_footnotes(1), StringTable2.GetText(857459), FormatHelpers.FormatNumber(EndRange.UpperLimit, FactorName), "")
-                _footnotes(1) = FormatHelpers.AddField(_footnotes(1), StringTable2.GetText(795392), FormatHelpers.FormatNumber(Baseline, FactorName), "")
-                _footnotes(1) = FormatHelpers.AddField(_footnotes(1), StringTable2.GetText(857468), FormatHelpers.FormatNumber(LowerMarginValue, FactorName), "")
+                _footnotes(1) = FormatHelpers.AddField(_footnotes(1), StringTable2.GetText(795392), FormatHelpers.FormatNumber(LowerEquivalenceLimit, FactorName), "")
+                _footnotes(1) = FormatHelpers.AddField(_footnotes(1), StringTable2.GetText(857468), FormatHelpers.FormatNumber(UpperEquivalenceLimit, FactorName), "")
 
                 ' The first note is written with a heading. Commit flushes it before _footnotes(1)
                 ' is rebuilt for the second note.
@@ -128,8 +128,8 @@ Namespace Charting
                 _footnotes(1) = FormatHelpers.AddField(_footnotes(1), StringTable2.GetText(533850), FormatHelpers.FormatNumber(Ratio, GroupName), "")
                 _footnotes(1) = FormatHelpers.AddField(_footnotes(1), StringTable2.GetText(857450), FormatHelpers.FormatNumber(-Slack, FactorName), "")
                 _footnotes(1) = FormatHelpers.AddField(_footnotes(1), StringTable2.GetText(857459), FormatHelpers.FormatNumber(Slack, FactorName), "")
-                _footnotes(1) = FormatHelpers.AddField(_footnotes(1), StringTable2.GetText(795392), FormatHelpers.FormatNumber(Baseline, FactorName), "")
-                _footnotes(1) = FormatHelpers.AddField(_footnotes(1), StringTable2.GetText(857468), FormatHelpers.FormatNumber(LowerMarginValue, FactorName), "")
+                _footnotes(1) = FormatHelpers.AddField(_footnotes(1), StringTable2.GetText(795392), FormatHelpers.FormatNumber(LowerEquivalenceLimit, FactorName), "")
+                _footnotes(1) = FormatHelpers.AddField(_footnotes(1), StringTable2.GetText(857468), FormatHelpers.FormatNumber(UpperEquivalenceLimit, FactorName), "")
 
                 ' An empty heading places the second note under the same title as the first.
                 RulerReport2.WriteTitleSection(0, "", 0, 7, _footnotes, 1, 1, _rulers(1), "", ElementType)

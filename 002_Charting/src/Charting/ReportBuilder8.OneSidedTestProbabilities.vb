@@ -21,34 +21,34 @@ Namespace Charting
             AverageLow = (Cells(1).Stats(1).Mean + Cells(2).Stats(2).Mean) / 2
             AverageHigh = (Cells(1).Stats(2).Mean + Cells(2).Stats(1).Mean) / 2
             ' When Index is nonzero the margins are percentages of AverageLow, otherwise absolute
-            ' values. Example: AverageLow 50 with LowerMarginPercent 10 gives a margin of 5.
+            ' values. Example: AverageLow 50 with UpperLimitInput 10 gives a margin of 5.
             If Index <> 0 Then
-                LowerMarginValue = AverageLow * (LowerMarginPercent / 100)
-                Baseline = AverageLow * (BottomPercent / 100)
+                UpperEquivalenceLimit = AverageLow * (UpperLimitInput / 100)
+                LowerEquivalenceLimit = AverageLow * (LowerLimitInput / 100)
             Else
-                LowerMarginValue = LowerMarginPercent
-                Baseline = BottomPercent
+                UpperEquivalenceLimit = UpperLimitInput
+                LowerEquivalenceLimit = LowerLimitInput
             End If
-            LowerStep = (AverageHigh - AverageLow - Baseline) / EndRange.StandardError
-            BottomStep = (AverageHigh - AverageLow - LowerMarginValue) / EndRange.StandardError
-            LowerBound = MathHelper2.TailProbability(-LowerStep, EndRange.DegreesOfFreedom)
-            EndPosition = MathHelper2.TailProbability(BottomStep, EndRange.DegreesOfFreedom)
-            RangeDelta = Math.Abs(LowerBound - EndPosition)
-            ' Abs makes Threshold positive whatever sign CriticalValue returns, so one value
+            LowerTestT = (AverageHigh - AverageLow - LowerEquivalenceLimit) / EndRange.StandardError
+            UpperTestT = (AverageHigh - AverageLow - UpperEquivalenceLimit) / EndRange.StandardError
+            LowerTestP = MathHelper2.TailProbability(-LowerTestT, EndRange.DegreesOfFreedom)
+            UpperTestP = MathHelper2.TailProbability(UpperTestT, EndRange.DegreesOfFreedom)
+            RangeDelta = Math.Abs(LowerTestP - UpperTestP)
+            ' Abs makes CriticalT positive whatever sign CriticalValue returns, so one value
             ' serves both one-sided tests.
-            Threshold = Math.Abs(MathHelper2.CriticalValue(Ratio, EndRange.DegreesOfFreedom))
+            CriticalT = Math.Abs(MathHelper2.CriticalValue(Ratio, EndRange.DegreesOfFreedom))
 
             ' Arguments are 1-based, so slot 0 stays unused, as in _footnotes.
             ReDim FormatArgs(7)
             FormatArgs(1) = StringTable2.GetText(858294)
-            FormatArgs(2) = FormatHelpers.FormatNumber(LowerBound, GroupName)
-            FormatArgs(3) = FormatHelpers.FormatNumber(EndPosition, GroupName)
+            FormatArgs(2) = FormatHelpers.FormatNumber(LowerTestP, GroupName)
+            FormatArgs(3) = FormatHelpers.FormatNumber(UpperTestP, GroupName)
             FormatArgs(4) = FormatHelpers.FormatNumber(RangeDelta, GroupName)
             ' Equivalence is concluded only when both one-sided statistics pass: the difference is
-            ' significantly above Baseline and significantly below LowerMarginValue. Example:
-            ' difference 2, Baseline -5, margin 5, StandardError 2 gives 3.5 and -1.5, so with
-            ' Threshold 2 it fails.
-            If LowerStep > Threshold And BottomStep < -Threshold Then
+            ' significantly above LowerEquivalenceLimit and significantly below UpperEquivalenceLimit. Example:
+            ' difference 2, LowerEquivalenceLimit -5, margin 5, StandardError 2 gives 3.5 and -1.5, so with
+            ' CriticalT 2 it fails.
+            If LowerTestT > CriticalT And UpperTestT < -CriticalT Then
                 FormatArgs(5) = StringTable2.GetText(275725)
                 ' FirstRow keeps the conclusion so the footnote below picks the matching wording.
                 FirstRow = 1

@@ -28,34 +28,34 @@ Partial Friend NotInheritable Class ReportBuilder8
         ' A nonzero Index treats both margins as percentages of AverageLow, so 20 percent of 12
         ' gives 2.4. Otherwise they are used as absolute values.
         If Index <> 0 Then
-            LowerMarginValue = AverageLow * (LowerMarginPercent / 100)
-            Baseline = AverageLow * (BottomPercent / 100)
+            UpperEquivalenceLimit = AverageLow * (UpperLimitInput / 100)
+            LowerEquivalenceLimit = AverageLow * (LowerLimitInput / 100)
         Else
-            LowerMarginValue = LowerMarginPercent
-            Baseline = BottomPercent
+            UpperEquivalenceLimit = UpperLimitInput
+            LowerEquivalenceLimit = LowerLimitInput
         End If
 
         ' Both steps are divided by EndRange.Ceiling. A zero ceiling yields Infinity or NaN in
         ' Double arithmetic rather than an exception.
-        LowerStep = (AverageHigh - AverageLow - Baseline) / EndRange.Ceiling
-        BottomStep = (AverageHigh - AverageLow - LowerMarginValue) / EndRange.Ceiling
+        LowerTestT = (AverageHigh - AverageLow - LowerEquivalenceLimit) / EndRange.Ceiling
+        UpperTestT = (AverageHigh - AverageLow - UpperEquivalenceLimit) / EndRange.Ceiling
 
-        LowerBound = MathHelper2.TailProbability(-LowerStep, EndRange.Increment)
-        EndPosition = MathHelper2.TailProbability(BottomStep, EndRange.Increment)
-        RangeDelta = Math.Abs(LowerBound - EndPosition)
-        Threshold = Math.Abs(MathHelper2.CriticalValue(Ratio, EndRange.Increment))
+        LowerTestP = MathHelper2.TailProbability(-LowerTestT, EndRange.Increment)
+        UpperTestP = MathHelper2.TailProbability(UpperTestT, EndRange.Increment)
+        RangeDelta = Math.Abs(LowerTestP - UpperTestP)
+        CriticalT = Math.Abs(MathHelper2.CriticalValue(Ratio, EndRange.Increment))
 
         ' The array is used from index 1, so slots 0 and 7 stay empty.
         FormatArgs = New Object(7) {}
         FormatArgs(1) = StringTable2.GetText(858843)
-        FormatArgs(2) = FormatHelpers.FormatNumber(LowerStep, Caption)
-        FormatArgs(3) = FormatHelpers.FormatNumber(BottomStep, Caption)
-        FormatArgs(4) = FormatHelpers.FormatNumber(Threshold, Caption)
+        FormatArgs(2) = FormatHelpers.FormatNumber(LowerTestT, Caption)
+        FormatArgs(3) = FormatHelpers.FormatNumber(UpperTestT, Caption)
+        FormatArgs(4) = FormatHelpers.FormatNumber(CriticalT, Caption)
         FormatArgs(5) = FormatHelpers.FormatNumber(EndRange.Increment, StringTable2.GetText(5584))
 
         ' The result is within limits only when the steps fall on opposite sides of the threshold
         ' band. FirstRow keeps this outcome so the footnote wording matches the table.
-        If LowerStep > Threshold And BottomStep < -Threshold Then
+        If LowerTestT > CriticalT And UpperTestT < -CriticalT Then
             FormatArgs(6) = StringTable2.GetText(275725)
             FirstRow = 1
         Else
@@ -90,8 +90,8 @@ Partial Friend NotInheritable Class ReportBuilder8
             _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857432), CStr(Cells(1).Summary.Total), StringTable2.GetText(5584))
             _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857441), CStr(Cells(2).Summary.Total), StringTable2.GetText(5584))
             _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(533850), FormatHelpers.FormatNumber(Ratio, GroupName), "")
-            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(795410), FormatHelpers.FormatNumber(LowerBound, GroupName), "")
-            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(860097), FormatHelpers.FormatNumber(EndPosition, GroupName), "")
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(795410), FormatHelpers.FormatNumber(LowerTestP, GroupName), "")
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(860097), FormatHelpers.FormatNumber(UpperTestP, GroupName), "")
 
             RulerReport2.WriteTitleSection(0, StringTable2.GetText(857477), 0, 7, _footnotes, 1, 1, _rulers(1), "", ElementType)
         End If

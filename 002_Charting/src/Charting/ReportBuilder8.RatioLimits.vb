@@ -23,20 +23,20 @@ Partial Friend NotInheritable Class ReportBuilder8
         ' When Index is nonzero the margins are percentages of AverageLow; for example, 25 with an
         ' average of 40 gives 10. When it is zero they are used as absolute values.
         If Index <> 0 Then
-            LowerMarginValue = AverageLow * (LowerMarginPercent / 100)
-            Baseline = AverageLow * (BottomPercent / 100)
-        Else : LowerMarginValue = LowerMarginPercent : Baseline = BottomPercent
+            UpperEquivalenceLimit = AverageLow * (UpperLimitInput / 100)
+            LowerEquivalenceLimit = AverageLow * (LowerLimitInput / 100)
+        Else : UpperEquivalenceLimit = UpperLimitInput : LowerEquivalenceLimit = LowerLimitInput
         End If
         ' ReDim clears every slot, and row 2 overwrites all the slots it prints.
         ReDim FormatArgs(7)
         FormatArgs(1) = StringTable2.GetText(856531)
-        FormatArgs(2) = FormatHelpers.FormatNumber((Baseline / AverageLow + 1) * 100, FactorName)
+        FormatArgs(2) = FormatHelpers.FormatNumber((LowerEquivalenceLimit / AverageLow + 1) * 100, FactorName)
         FormatArgs(3) = FormatHelpers.FormatNumber((EndRange.Lower / AverageLow + 1) * 100, FactorName)
         FormatArgs(4) = FormatHelpers.FormatNumber((EndRange.Upper / AverageLow + 1) * 100, FactorName)
-        FormatArgs(5) = FormatHelpers.FormatNumber((LowerMarginValue / AverageLow + 1) * 100, FactorName)
+        FormatArgs(5) = FormatHelpers.FormatNumber((UpperEquivalenceLimit / AverageLow + 1) * 100, FactorName)
         ' The row counts as significant only when the whole interval lies strictly inside
-        ' (Baseline, LowerMarginValue). FirstRow records this to choose the footnote wording.
-        If Baseline < EndRange.Lower And LowerMarginValue > EndRange.Upper Then
+        ' (LowerEquivalenceLimit, UpperEquivalenceLimit). FirstRow records this to choose the footnote wording.
+        If LowerEquivalenceLimit < EndRange.Lower And UpperEquivalenceLimit > EndRange.Upper Then
             FormatArgs(6) = StringTable2.GetText(275725)
             FirstRow = 1
         Else : FormatArgs(6) = StringTable2.GetText(275732)
@@ -44,12 +44,12 @@ Partial Friend NotInheritable Class ReportBuilder8
         End If
         ReportPrinter.WriteCell(FormatArgs(1), 0, FormatArgs(2), 0, FormatArgs(3), 0, FormatArgs(4), Padding, FormatArgs(5), Padding, FormatArgs(6), Padding, ElementType)
         FormatArgs(1) = StringTable2.GetText(856558)
-        FormatArgs(2) = FormatHelpers.FormatNumber((Baseline / AverageLow + 1) * 100, FactorName)
+        FormatArgs(2) = FormatHelpers.FormatNumber((LowerEquivalenceLimit / AverageLow + 1) * 100, FactorName)
         FormatArgs(3) = FormatHelpers.FormatNumber((-Slack / AverageLow + 1) * 100, FactorName)
         FormatArgs(4) = FormatHelpers.FormatNumber((Slack / AverageLow + 1) * 100, FactorName)
-        FormatArgs(5) = FormatHelpers.FormatNumber((LowerMarginValue / AverageLow + 1) * 100, FactorName)
+        FormatArgs(5) = FormatHelpers.FormatNumber((UpperEquivalenceLimit / AverageLow + 1) * 100, FactorName)
         ' This is the same inclusion test as the first row, with the interval fixed at ±Slack.
-        If Baseline < -Slack And LowerMarginValue > Slack Then
+        If LowerEquivalenceLimit < -Slack And UpperEquivalenceLimit > Slack Then
             FormatArgs(6) = StringTable2.GetText(275725)
             LastRow = 1
         Else : FormatArgs(6) = StringTable2.GetText(275732)
@@ -72,8 +72,8 @@ Partial Friend NotInheritable Class ReportBuilder8
         Exponent = Curvature / Math.Sqrt(Bias * Delta)
         ReDim FormatArgs(7)
         FormatArgs(1) = StringTable2.GetText(856585)
-        FormatArgs(2) = FormatHelpers.FormatNumber((Baseline / AverageLow + 1) * 100, FactorName)
-        FormatArgs(5) = FormatHelpers.FormatNumber((LowerMarginValue / AverageLow + 1) * 100, FactorName)
+        FormatArgs(2) = FormatHelpers.FormatNumber((LowerEquivalenceLimit / AverageLow + 1) * 100, FactorName)
+        FormatArgs(5) = FormatHelpers.FormatNumber((UpperEquivalenceLimit / AverageLow + 1) * 100, FactorName)
         ' This row is filled only when both Spread and Curvature exceed their critical t values.
         ' Otherwise slots 3, 4 and 6 stay Nothing from the ReDim, so those cells print blank.
         ' Precision, Spacing and Rho then keep whatever they held before.
@@ -95,9 +95,9 @@ Partial Friend NotInheritable Class ReportBuilder8
                 Rho = (-MaxX + Math.Sqrt(Math.Abs(MaxX * MaxX - MinX * MaxY))) / MinX
                 FormatArgs(3) = FormatHelpers.FormatNumber(Spacing * 100, FactorName)
                 FormatArgs(4) = FormatHelpers.FormatNumber(Rho * 100, FactorName)
-                ' Baseline and LowerMarginValue are turned into ratios here to match Spacing and
-                ' Rho. For example, Baseline -20 with AverageLow 100 gives 0.8.
-                If Baseline / AverageLow + 1 < Spacing And LowerMarginValue / AverageLow + 1 > Rho Then
+                ' LowerEquivalenceLimit and UpperEquivalenceLimit are turned into ratios here to match Spacing and
+                ' Rho. For example, LowerEquivalenceLimit -20 with AverageLow 100 gives 0.8.
+                If LowerEquivalenceLimit / AverageLow + 1 < Spacing And UpperEquivalenceLimit / AverageLow + 1 > Rho Then
                     FormatArgs(6) = StringTable2.GetText(275725)
                     Precision = 1
                 Else : FormatArgs(6) = StringTable2.GetText(275732)
@@ -130,8 +130,8 @@ Partial Friend NotInheritable Class ReportBuilder8
             _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(533850), FormatHelpers.FormatNumber(Ratio, GroupName), "")
             _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857450), FormatHelpers.FormatNumber((EndRange.Lower / AverageLow + 1) * 100, FactorName), "")
             _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857459), FormatHelpers.FormatNumber((EndRange.Upper / AverageLow + 1) * 100, FactorName), "")
-            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(795392), FormatHelpers.FormatNumber((Baseline / AverageLow + 1) * 100, FactorName), "")
-            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857468), FormatHelpers.FormatNumber((LowerMarginValue / AverageLow + 1) * 100, FactorName), "")
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(795392), FormatHelpers.FormatNumber((LowerEquivalenceLimit / AverageLow + 1) * 100, FactorName), "")
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857468), FormatHelpers.FormatNumber((UpperEquivalenceLimit / AverageLow + 1) * 100, FactorName), "")
             ' Only the first footnote section carries a heading; the later ones pass an empty
             ' title.
             RulerReport2.WriteTitleSection(0, StringTable2.GetText(857477), 0, 7, _footnotes, 1, 1, _rulers(1), "", ElementType)
@@ -152,8 +152,8 @@ Partial Friend NotInheritable Class ReportBuilder8
             _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(533850), FormatHelpers.FormatNumber(Ratio, GroupName), "")
             _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857450), FormatHelpers.FormatNumber((-Slack / AverageLow + 1) * 100, FactorName), "")
             _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857459), FormatHelpers.FormatNumber((Slack / AverageLow + 1) * 100, FactorName), "")
-            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(795392), FormatHelpers.FormatNumber((Baseline / AverageLow + 1) * 100, FactorName), "")
-            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857468), FormatHelpers.FormatNumber((LowerMarginValue / AverageLow + 1) * 100, FactorName), "")
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(795392), FormatHelpers.FormatNumber((LowerEquivalenceLimit / AverageLow + 1) * 100, FactorName), "")
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857468), FormatHelpers.FormatNumber((UpperEquivalenceLimit / AverageLow + 1) * 100, FactorName), "")
             RulerReport2.WriteTitleSection(0, "", 0, 7, _footnotes, 1, 1, _rulers(1), "", ElementType)
             ReportPrinter.Commit(ElementType)
             _footnotes(1) = StringTable2.GetText(856614)
@@ -174,8 +174,8 @@ Partial Friend NotInheritable Class ReportBuilder8
             ' cells.
             _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857450), FormatHelpers.FormatNumber(Spacing * 100, FactorName), "")
             _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857459), FormatHelpers.FormatNumber(Rho * 100, FactorName), "")
-            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(795392), FormatHelpers.FormatNumber((Baseline / AverageLow + 1) * 100, FactorName), "")
-            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857468), FormatHelpers.FormatNumber((LowerMarginValue / AverageLow + 1) * 100, FactorName), "")
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(795392), FormatHelpers.FormatNumber((LowerEquivalenceLimit / AverageLow + 1) * 100, FactorName), "")
+            _footnotes(1) = FormatHelpers.ReplaceField(_footnotes(1), StringTable2.GetText(857468), FormatHelpers.FormatNumber((UpperEquivalenceLimit / AverageLow + 1) * 100, FactorName), "")
             RulerReport2.WriteTitleSection(0, "", 0, 7, _footnotes, 1, 1, _rulers(1), "", ElementType)
         End If
         ' This runs whether or not footnotes were written, so the table is always committed.

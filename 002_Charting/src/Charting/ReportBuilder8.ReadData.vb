@@ -201,11 +201,11 @@ Namespace Charting
             ' When Index is nonzero, the margins are percentages of AverageLow, so 20 percent of
             ' 200 gives 40. Otherwise they are used as absolute values.
             If Index <> 0 Then
-                LowerMarginValue = AverageLow * (LowerMarginPercent / 100)
-                Baseline = AverageLow * (BottomPercent / 100)
+                UpperEquivalenceLimit = AverageLow * (UpperLimitInput / 100)
+                LowerEquivalenceLimit = AverageLow * (LowerLimitInput / 100)
             Else
-                LowerMarginValue = LowerMarginPercent
-                Baseline = BottomPercent
+                UpperEquivalenceLimit = UpperLimitInput
+                LowerEquivalenceLimit = LowerLimitInput
             End If
 
             ' Fill the plot data
@@ -225,8 +225,8 @@ Namespace Charting
                         Samples = Samples + 1
                         ' Only group 1 values are shifted by the margins before doubling. Group 2
                         ' values are doubled with no shift.
-                        Matrix(1, Samples) = (_dataPoints(Stride).Difference - LowerMarginValue) * 2
-                        Matrix(3, Samples) = (_dataPoints(Stride).Difference - Baseline) * 2
+                        Matrix(1, Samples) = (_dataPoints(Stride).Difference - UpperEquivalenceLimit) * 2
+                        Matrix(3, Samples) = (_dataPoints(Stride).Difference - LowerEquivalenceLimit) * 2
                     End With
                 Else
                     With Cells(2)

@@ -29,9 +29,9 @@ Partial Friend NotInheritable Class ReportBuilder8
     Private Values As Double()
     Private PercentLabel As String
     Private YLabel As String
-    Private BottomPercent As Double
+    Private LowerLimitInput As Double
     Private Ratio As Double
-    Private LowerMarginPercent As Double
+    Private UpperLimitInput As Double
     Private Factors As StatisticalTypes.FactorType()
     Private FactorName As String
     Private GroupName As String
@@ -39,8 +39,8 @@ Partial Friend NotInheritable Class ReportBuilder8
     Private Caption As String
     Private Subtitle As String
     Private Panel As BRAVATRO.PanelFrm
-    Private LowerBound As Double
-    Private EndPosition As Double
+    Private LowerTestP As Double
+    Private UpperTestP As Double
     Private FileName As String
     Private Indices() As Integer
     Private ColumnNames() As String
@@ -59,7 +59,7 @@ Partial Friend NotInheritable Class ReportBuilder8
     Private Ratio2 As Double
     Private Spacing As Double
     Private Index As Integer
-    Private Baseline As Double
+    Private LowerEquivalenceLimit As Double
     Private Gap As Integer
     Private Shift As Integer
     Private Repeat As Integer
@@ -130,15 +130,15 @@ Partial Friend NotInheritable Class ReportBuilder8
     Private _footnotes() As String
     Private Delta As Double
     Private Iterations As Integer
-    Private Threshold As Double
+    Private CriticalT As Double
     Private Zeta As Double
-    Private LowerStep As Double
+    Private LowerTestT As Double
     Private StartRange As CurveFit.RulerOptions
     Private EndRange As CurveFit.RulerOptions
     Private AverageHigh As Double
-    Private BottomStep As Double
+    Private UpperTestT As Double
     Private Rho As Double
-    Private LowerMarginValue As Double
+    Private UpperEquivalenceLimit As Double
     Private Bins As Integer
     Private _variableLabels As Integer
     Private Readings() As ValueModule.ValueType
