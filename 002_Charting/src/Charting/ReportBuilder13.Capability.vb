@@ -14,7 +14,7 @@ Namespace Charting
         Private Sub ComputeCapability()
             Dim isMissing As Boolean
             RichTextHelper.AppendNote(_panel.RichTextBox_Notes, _columnLabels(135))
-            For _segmentNumber = 1 To _minorTickCount
+            For _segmentNumber = 1 To _segmentCount
                 If _chartParams.FixedMeanInt Then
                     _chartParams.Mean(_segmentNumber) = _meanTable(_segmentNumber, 0)
                 Else
@@ -63,24 +63,24 @@ Namespace Charting
                             Else
                                 ExportHelpers.ApplyRowValues(_bars(_observationIndex).Row, _chartParams.NumVars, _valueItems, _pendingValues, _tableIndex)
                             End If
-                            For _fontSize = 1 To _chartParams.NumVars
+                            For _itemIndex = 1 To _chartParams.NumVars
                                 If _chartParams.InputType = 0 Then
-                                    _kurtosisValue = _pendingValues(_fontSize)
-                                    isMissing = _flags(_fontSize)
+                                    _observedValue = _pendingValues(_itemIndex)
+                                    isMissing = _flags(_itemIndex)
                                 Else
-                                    _kurtosisValue = _pendingValues(_valueItems(_fontSize).VarNo)
+                                    _observedValue = _pendingValues(_valueItems(_itemIndex).VarNo)
                                     ' Values at or below -1.7E+308 mark a missing entry.
-                                    If _kurtosisValue > -1.7E+308 Then
+                                    If _observedValue > -1.7E+308 Then
                                         isMissing = False
                                     Else
                                         isMissing = True
                                     End If
                                 End If
                                 If Not isMissing Then
-                                    If ((_chartParams.UpperSpecFlag = -1) AndAlso (_kurtosisValue > _chartParams.UpperSpec)) Then
+                                    If ((_chartParams.UpperSpecFlag = -1) AndAlso (_observedValue > _chartParams.UpperSpec)) Then
                                         _chartParams.PrcntUs(_segmentNumber) = _chartParams.PrcntUs(_segmentNumber) + 1
                                     End If
-                                    If ((_chartParams.LowerSpecFlag) AndAlso (_kurtosisValue < _chartParams.LowerSpec)) Then
+                                    If ((_chartParams.LowerSpecFlag) AndAlso (_observedValue < _chartParams.LowerSpec)) Then
                                         _chartParams.PrcntLs(_segmentNumber) = _chartParams.PrcntLs(_segmentNumber) + 1
                                     End If
                                     _dropIndex += 1
@@ -90,10 +90,10 @@ Namespace Charting
                                         _dataEnd += 100
                                         ReDim Preserve _cumulative(_dataEnd)
                                     End If
-                                    _cumulative(_dropIndex) = _kurtosisValue
+                                    _cumulative(_dropIndex) = _observedValue
                                     _chartParams.capcount(_segmentNumber) = _chartParams.capcount(_segmentNumber) + 1
                                     If _chartParams.Sigma(_segmentNumber) > 0 Then
-                                        _medianValue = (_kurtosisValue - _chartParams.Mean(_segmentNumber)) / _chartParams.Sigma(_segmentNumber)
+                                        _medianValue = (_observedValue - _chartParams.Mean(_segmentNumber)) / _chartParams.Sigma(_segmentNumber)
                                     End If
                                     ' Bin index is Int(z*100 + 550) \ 100, about floor(z + 5.5),
                                     ' so each bin is one sigma wide with bin 5 centred on the
@@ -185,23 +185,23 @@ Namespace Charting
                             _chartParams.Cpk(_segmentNumber) = _chartParams.Cpk2(_segmentNumber)
                         End If
                         If _chartParams.capcount(_segmentNumber) > 1 Then
-                            _bottomMargin = _chartParams.capcount(_segmentNumber) - 1
+                            _cpDf = _chartParams.capcount(_segmentNumber) - 1
                             ' With nu = n - 1, this is the variance term for Cpk: Cpk^2 / (2(nu -
                             ' 2)) * (1 + 6/nu) + nu / (9(nu - 2) n).
-                            _rightMargin = (_chartParams.Cpk(_segmentNumber) * _chartParams.Cpk(_segmentNumber) / (2 * (_bottomMargin - 2))) * (1 + 6 / _bottomMargin)
-                            _rightMargin = _rightMargin + _bottomMargin / (9 * (_bottomMargin - 2)) / _chartParams.capcount(_segmentNumber)
-                            _topMargin = MathHelper2.InverseNormal(_rangeValue / 2)
+                            _cpkMargin = (_chartParams.Cpk(_segmentNumber) * _chartParams.Cpk(_segmentNumber) / (2 * (_cpDf - 2))) * (1 + 6 / _cpDf)
+                            _cpkMargin = _cpkMargin + _cpDf / (9 * (_cpDf - 2)) / _chartParams.capcount(_segmentNumber)
+                            _normalQuantile = MathHelper2.InverseNormal(_alpha / 2)
                             ' Abs keeps Sqrt from getting a negative argument. The sign of the
                             ' margin comes from the quantile, so cpkLower adds it and cpkUpper
                             ' subtracts it.
-                            _rightMargin = _topMargin * Sqrt(Abs(_rightMargin))
-                            _chartParams.cpkLower(_segmentNumber) = _chartParams.Cpk(_segmentNumber) + _rightMargin
-                            _chartParams.cpkUpper(_segmentNumber) = _chartParams.Cpk(_segmentNumber) - _rightMargin
+                            _cpkMargin = _normalQuantile * Sqrt(Abs(_cpkMargin))
+                            _chartParams.cpkLower(_segmentNumber) = _chartParams.Cpk(_segmentNumber) + _cpkMargin
+                            _chartParams.cpkUpper(_segmentNumber) = _chartParams.Cpk(_segmentNumber) - _cpkMargin
                         End If
                         If _chartParams.TargetFlag = -1 Then
                             ' Cpk is reduced by how far the mean sits from target in sigma units.
                             ' A mean one sigma off target divides it by Sqrt(2).
-                            _verticalScale = _chartParams.Cpk(_segmentNumber) / Sqrt(1 + ((_chartParams.Mean(_segmentNumber) - _chartParams.Target) / _chartParams.Sigma(_segmentNumber)) ^ 2)
+                            _cpkm = _chartParams.Cpk(_segmentNumber) / Sqrt(1 + ((_chartParams.Mean(_segmentNumber) - _chartParams.Target) / _chartParams.Sigma(_segmentNumber)) ^ 2)
                         End If
                     End If
                     If (_chartParams.LowerSpecFlag = -1 And _chartParams.UpperSpecFlag = -1) Then
@@ -209,16 +209,16 @@ Namespace Charting
                         ' 13, LSL 7 and sigma 1 give Cp = 1.
                         _chartParams.CpValues(_segmentNumber) = (_chartParams.zupper(_segmentNumber) - _chartParams.zlower(_segmentNumber)) / 6
                         If _chartParams.capcount(_segmentNumber) > 1 Then
-                            _bottomMargin = _chartParams.capcount(_segmentNumber) - 1
+                            _cpDf = _chartParams.capcount(_segmentNumber) - 1
                             ' Cp limits scale Cp by Sqrt(chi-square quantile / nu), using
-                            ' _rangeValue split evenly between the two tails.
-                            _lowerLimit = MathHelper2.InverseChiSquare(_rangeValue / 2, _chartParams.capcount(_segmentNumber) - 1)
-                            _upperLimit = MathHelper2.InverseChiSquare(1 - _rangeValue / 2, _chartParams.capcount(_segmentNumber) - 1)
-                            _chartParams.cpLower(_segmentNumber) = _chartParams.CpValues(_segmentNumber) * Sqrt(Abs(_lowerLimit / _bottomMargin))
-                            _chartParams.cpUpper(_segmentNumber) = _chartParams.CpValues(_segmentNumber) * Sqrt(Abs(_upperLimit / _bottomMargin))
+                            ' _alpha split evenly between the two tails.
+                            _chiSquareLow = MathHelper2.InverseChiSquare(_alpha / 2, _chartParams.capcount(_segmentNumber) - 1)
+                            _chiSquareHigh = MathHelper2.InverseChiSquare(1 - _alpha / 2, _chartParams.capcount(_segmentNumber) - 1)
+                            _chartParams.cpLower(_segmentNumber) = _chartParams.CpValues(_segmentNumber) * Sqrt(Abs(_chiSquareLow / _cpDf))
+                            _chartParams.cpUpper(_segmentNumber) = _chartParams.CpValues(_segmentNumber) * Sqrt(Abs(_chiSquareHigh / _cpDf))
                         End If
                         If _chartParams.TargetFlag = -1 Then
-                            _horizontalScale = _chartParams.CpValues(_segmentNumber) / Sqrt(1 + ((_chartParams.Mean(_segmentNumber) - _chartParams.Target) / _chartParams.Sigma(_segmentNumber)) ^ 2)
+                            _cpm = _chartParams.CpValues(_segmentNumber) / Sqrt(1 + ((_chartParams.Mean(_segmentNumber) - _chartParams.Target) / _chartParams.Sigma(_segmentNumber)) ^ 2)
                         End If
                     End If
                 End If

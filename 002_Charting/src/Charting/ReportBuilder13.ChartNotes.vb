@@ -39,9 +39,9 @@ Partial Friend NotInheritable Class ReportBuilder13
                         For _observationIndex = 1 To _chartParams.obscount
                             ' Bars with Segment 0 or below are left out of the single histogram.
                             If _bars(_observationIndex).Segment > 0 Then
-                                For _fontSize = 1 To _bars(_observationIndex).NumRawData
+                                For _itemIndex = 1 To _bars(_observationIndex).NumRawData
                                     ii = ii + 1
-                                    dta(ii) = _bars(_observationIndex).RawData(_fontSize)
+                                    dta(ii) = _bars(_observationIndex).RawData(_itemIndex)
                                 Next
                             End If
                         Next
@@ -73,9 +73,9 @@ Partial Friend NotInheritable Class ReportBuilder13
                             NumVar = 0
                             For _observationIndex = 1 To _chartParams.obscount
                                 If _bars(_observationIndex).Segment = _segmentNumber Then
-                                    For _fontSize = 1 To _bars(_observationIndex).NumRawData
+                                    For _itemIndex = 1 To _bars(_observationIndex).NumRawData
                                         NumVar = NumVar + 1
-                                        dta(NumVar) = _bars(_observationIndex).RawData(_fontSize)
+                                        dta(NumVar) = _bars(_observationIndex).RawData(_itemIndex)
                                     Next
                                 End If
                             Next
@@ -108,8 +108,8 @@ Partial Friend NotInheritable Class ReportBuilder13
         End If
 
 
-        ' _segmentNumber is a field, not a local, so after this loop it holds _minorTickCount + 1.
-        For _segmentNumber = 1 To _minorTickCount
+        ' _segmentNumber is a field, not a local, so after this loop it holds _segmentCount + 1.
+        For _segmentNumber = 1 To _segmentCount
             ' In pass 1 each segment's label is set before the section, capability and report
             ' steps run.
             If _passMode = 1 Then

@@ -63,34 +63,34 @@ Partial Friend NotInheritable Class ReportBuilder13
             ReportPrinter.SetPosition(TitleBlock, 0, 0)
 
             ' The mark goes only on the row whose column index equals _limitMode (1, 2 or 3). Each
-            ' row resets _outputPath to "" so a mark from an earlier row is not carried over.
+            ' row resets _rowMark to "" so a mark from an earlier row is not carried over.
             If _limitMode = 2 Then
-                _outputPath = StringTable2.GetText(181313)
+                _rowMark = StringTable2.GetText(181313)
             Else
-                _outputPath = ""
+                _rowMark = ""
             End If
-            ReportPrinter.WriteCell(StringTable2.GetText(820417) & _outputPath, 0, _controlFactorMatrix(_segmentNumber, 2), _decimalPlaces2, _rangeValues(_segmentNumber, 2), _decimalPlaces2, TitleBlock)
+            ReportPrinter.WriteCell(StringTable2.GetText(820417) & _rowMark, 0, _controlFactorMatrix(_segmentNumber, 2), _decimalPlaces2, _rangeValues(_segmentNumber, 2), _decimalPlaces2, TitleBlock)
 
             ' When _sequenceNumber is 2, the column 3 row is left out and the column 1 row takes a
             ' different label.
             If _sequenceNumber <> 2 Then
                 If _limitMode = 3 Then
-                    _outputPath = StringTable2.GetText(181313)
+                    _rowMark = StringTable2.GetText(181313)
                 Else
-                    _outputPath = ""
+                    _rowMark = ""
                 End If
-                ReportPrinter.WriteCell(StringTable2.GetText(820446) & _outputPath, 0, _covariance(_segmentNumber, 3), _decimalPlaces2, _rangeValues(_segmentNumber, 3), _decimalPlaces2, TitleBlock)
+                ReportPrinter.WriteCell(StringTable2.GetText(820446) & _rowMark, 0, _covariance(_segmentNumber, 3), _decimalPlaces2, _rangeValues(_segmentNumber, 3), _decimalPlaces2, TitleBlock)
             End If
             If _limitMode = 1 Then
-                _outputPath = StringTable2.GetText(181313)
+                _rowMark = StringTable2.GetText(181313)
             Else
-                _outputPath = ""
+                _rowMark = ""
             End If
 
             If _sequenceNumber = 2 Then
-                ReportPrinter.WriteCell(StringTable2.GetText(751054) & _outputPath, 0, _covariance(_segmentNumber, 1), _decimalPlaces2, _rangeValues(_segmentNumber, 1), _decimalPlaces2, TitleBlock)
+                ReportPrinter.WriteCell(StringTable2.GetText(751054) & _rowMark, 0, _covariance(_segmentNumber, 1), _decimalPlaces2, _rangeValues(_segmentNumber, 1), _decimalPlaces2, TitleBlock)
             Else
-                ReportPrinter.WriteCell(StringTable2.GetText(820501) & _outputPath, 0, _covariance(_segmentNumber, 1), _decimalPlaces2, _rangeValues(_segmentNumber, 1), _decimalPlaces2, TitleBlock)
+                ReportPrinter.WriteCell(StringTable2.GetText(820501) & _rowMark, 0, _covariance(_segmentNumber, 1), _decimalPlaces2, _rangeValues(_segmentNumber, 1), _decimalPlaces2, TitleBlock)
             End If
             ' This row appears only for display modes 2 and 3. Its middle cell is left blank and
             ' only the column 0 value is shown.

@@ -26,9 +26,9 @@ Partial Friend NotInheritable Class ReportBuilder13
                         ' Only positive segments are included; subgroups in segment 0 or a
                         ' negative segment are left out.
                         If _bars(_observationIndex).Segment > 0 Then
-                            For _fontSize = 1 To _bars(_observationIndex).NumRawData
+                            For _itemIndex = 1 To _bars(_observationIndex).NumRawData
                                 allCount = allCount + 1
-                                allValues(allCount) = _bars(_observationIndex).RawData(_fontSize)
+                                allValues(allCount) = _bars(_observationIndex).RawData(_itemIndex)
                             Next
                         End If
                     Next
@@ -53,9 +53,9 @@ Partial Friend NotInheritable Class ReportBuilder13
                         segmentCount = 0
                         For _observationIndex = 1 To _chartParams.obscount
                             If _bars(_observationIndex).Segment = _segmentNumber Then
-                                For _fontSize = 1 To _bars(_observationIndex).NumRawData
+                                For _itemIndex = 1 To _bars(_observationIndex).NumRawData
                                     segmentCount = segmentCount + 1
-                                    segmentValues(segmentCount) = _bars(_observationIndex).RawData(_fontSize)
+                                    segmentValues(segmentCount) = _bars(_observationIndex).RawData(_itemIndex)
                                 Next
                             End If
                         Next

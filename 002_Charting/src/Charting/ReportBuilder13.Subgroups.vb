@@ -21,22 +21,22 @@ Partial Friend NotInheritable Class ReportBuilder13
         If _chartParams.SubgroupType = 0 Then
             '  Changing Subgroups
             _chartParams.SubgroupSize = 0
-            ' _binCount is a field, not a local, because TrackSegmentRow reads it to find the
+            ' _dataRow is a field, not a local, because TrackSegmentRow reads it to find the
             ' source row.
-            For _binCount = _chartParams.First To _chartParams.Last
-                If ConditionChecker.TryAdvance(_binCount) Then
-                    _isRowIncluded = ControlChartHelpers.RowInUse(_binCount, _chartParams)
+            For _dataRow = _chartParams.First To _chartParams.Last
+                If ConditionChecker.TryAdvance(_dataRow) Then
+                    _isRowIncluded = ControlChartHelpers.RowInUse(_dataRow, _chartParams)
                     If _isRowIncluded Then
                         If _isDirty Then
                             NumInSub = 1
                             j = 1
-                            s1.Row = _binCount
+                            s1.Row = _dataRow
                             Lbl1 = ExportHelpers.GetRowValue(s1)
                             SvalHold = ExportHelpers.GetRowValue(s1)
                             If Lbl1 <> "" Then _isDirty = False
                             _groupCount2 = 1
                         Else
-                            s1.Row = _binCount
+                            s1.Row = _dataRow
                             Lbl1 = ExportHelpers.GetRowValue(s1)
                             If Lbl1 <> "" Then
                                 ' A new subgroup starts only when the value changes between
@@ -57,15 +57,15 @@ Partial Friend NotInheritable Class ReportBuilder13
                         End If
                     End If
                 End If
-            Next _binCount
+            Next _dataRow
             _chartParams.SubgroupSize = j
         Else
             '  Fixed Subgroup Size
             NumInSub = 0
             _groupCount2 = 1
-            For _binCount = _chartParams.First To _chartParams.Last
-                If ConditionChecker.TryAdvance(_binCount) Then
-                    _isRowIncluded = ControlChartHelpers.RowInUse(_binCount, _chartParams)
+            For _dataRow = _chartParams.First To _chartParams.Last
+                If ConditionChecker.TryAdvance(_dataRow) Then
+                    _isRowIncluded = ControlChartHelpers.RowInUse(_dataRow, _chartParams)
                     If _isRowIncluded Then
                         NumInSub = NumInSub + 1
                         If NumInSub > _chartParams.SubgroupSize Then
@@ -74,7 +74,7 @@ Partial Friend NotInheritable Class ReportBuilder13
                         End If
                     End If
                 End If
-            Next _binCount
+            Next _dataRow
         End If
     End Sub
     ''' <summary>
@@ -117,13 +117,13 @@ Partial Friend NotInheritable Class ReportBuilder13
         _footerLines = 0
         If _chartParams.SubgroupType = 0 Then
             '  Changing Subgroups
-            For _binCount = _chartParams.First To _chartParams.Last
-                If ConditionChecker.TryAdvance(_binCount) Then
-                    _isRowIncluded = ControlChartHelpers.RowInUse(_binCount, _chartParams)
+            For _dataRow = _chartParams.First To _chartParams.Last
+                If ConditionChecker.TryAdvance(_dataRow) Then
+                    _isRowIncluded = ControlChartHelpers.RowInUse(_dataRow, _chartParams)
                     If _isRowIncluded Then
                         If _isDirty Then
-                            s1.Row = _binCount
-                            C1.Row = _binCount
+                            s1.Row = _dataRow
+                            C1.Row = _dataRow
                             Lbl1 = ExportHelpers.GetRowValue(s1)
                             SvalHold = ExportHelpers.GetRowValue(s1)
                             If Lbl1 <> "" Then
@@ -134,17 +134,17 @@ Partial Friend NotInheritable Class ReportBuilder13
                                 _gridValues(i, j) = ExportHelpers.GetRowValue(C1)
                                 TrackSegmentRow(i)
                                 If _chartParams.LabelVar > 0 Then
-                                    L1.Row = _binCount
+                                    L1.Row = _dataRow
                                     _gridValues(i, _chartParams.SubgroupSize + 1) = ExportHelpers.GetRowValue(L1)
                                 End If
                                 If _chartParams.PointLabelVar > 0 Then
-                                    L2.Row = _binCount
+                                    L2.Row = _dataRow
                                     _gridValues(i, _chartParams.SubgroupSize + 2) = ExportHelpers.GetRowValue(L2)
                                 End If
                             End If
                         Else
-                            s1.Row = _binCount
-                            C1.Row = _binCount
+                            s1.Row = _dataRow
+                            C1.Row = _dataRow
                             Lbl1 = ExportHelpers.GetRowValue(s1)
                             If Lbl1 <> "" Then
                                 If Lbl1 = SvalHold Then
@@ -169,11 +169,11 @@ Partial Friend NotInheritable Class ReportBuilder13
                                         TrackSegmentRow(i)
                                     End If
                                     If _chartParams.LabelVar > 0 Then
-                                        L1.Row = _binCount
+                                        L1.Row = _dataRow
                                         _gridValues(i, _chartParams.SubgroupSize + 1) = ExportHelpers.GetRowValue(L1)
                                     End If
                                     If _chartParams.PointLabelVar > 0 Then
-                                        L2.Row = _binCount
+                                        L2.Row = _dataRow
                                         _gridValues(i, _chartParams.SubgroupSize + 2) = ExportHelpers.GetRowValue(L2)
                                     End If
                                 End If
@@ -189,25 +189,25 @@ Partial Friend NotInheritable Class ReportBuilder13
                 Else
                     TrackSegmentRow(i)
                 End If
-            Next _binCount
+            Next _dataRow
         Else
             '  Fixed Subgroup Size
             i = 1
             j = 0
-            For _binCount = _chartParams.First To _chartParams.Last
-                If ConditionChecker.TryAdvance(_binCount) Then
-                    _isRowIncluded = ControlChartHelpers.RowInUse(_binCount, _chartParams)
+            For _dataRow = _chartParams.First To _chartParams.Last
+                If ConditionChecker.TryAdvance(_dataRow) Then
+                    _isRowIncluded = ControlChartHelpers.RowInUse(_dataRow, _chartParams)
                     If _isRowIncluded Then
                         ' The rollover rule matches the one in ComputeSubgroupSizes, so i never
                         ' exceeds _groupCount2.
                         j = j + 1
                         If i = 1 And j = 1 Then
                             If _chartParams.LabelVar > 0 Then
-                                L1.Row = _binCount
+                                L1.Row = _dataRow
                                 _gridValues(i, _chartParams.SubgroupSize + 1) = ExportHelpers.GetRowValue(L1)
                             End If
                             If _chartParams.PointLabelVar > 0 Then
-                                L2.Row = _binCount
+                                L2.Row = _dataRow
                                 _gridValues(i, _chartParams.SubgroupSize + 2) = ExportHelpers.GetRowValue(L2)
                             End If
                         End If
@@ -215,22 +215,22 @@ Partial Friend NotInheritable Class ReportBuilder13
                             i = i + 1
                             j = 1
                             If _chartParams.LabelVar > 0 Then
-                                L1.Row = _binCount
+                                L1.Row = _dataRow
                                 _gridValues(i, _chartParams.SubgroupSize + 1) = ExportHelpers.GetRowValue(L1)
                             End If
                             If _chartParams.PointLabelVar > 0 Then
-                                L2.Row = _binCount
+                                L2.Row = _dataRow
                                 _gridValues(i, _chartParams.SubgroupSize + 2) = ExportHelpers.GetRowValue(L2)
                             End If
                         End If
-                        C1.Row = _binCount
+                        C1.Row = _dataRow
                         _gridValues(i, j) = ExportHelpers.GetRowValue(C1)
                         TrackSegmentRow(i)
                     End If
                 Else
                     TrackSegmentRow(i)
                 End If
-            Next _binCount
+            Next _dataRow
             ' Only the last subgroup can be short here.
             If j < _chartParams.SubgroupSize Then
                 For k = j + 1 To _chartParams.SubgroupSize
@@ -267,7 +267,7 @@ Partial Friend NotInheritable Class ReportBuilder13
         ReDim _chartParams.ChartRows.RLast(_chartParams.ChartRows.NumSegments)
     End Sub
     ''' <summary>
-    ''' Converts source-row segment ranges into subgroup ranges. When the current row _binCount lies
+    ''' Converts source-row segment ranges into subgroup ranges. When the current row _dataRow lies
     ''' inside a segment's saved source range, subgroup j extends that segment. rFirst takes the
     ''' first j seen and RLast the largest. For example, if source rows 1-10 form subgroups 1-2, the
     ''' segment becomes 1-2.
@@ -275,7 +275,7 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private Sub TrackSegmentRow(ByVal j As Integer)
         Dim i As Integer
         For i = 1 To _chartParams.CalcRows.NumSegments
-            If _binCount >= _chartParams.CalcRows.rFirstHold(i) And _binCount <= _chartParams.CalcRows.RLastHold(i) Then
+            If _dataRow >= _chartParams.CalcRows.rFirstHold(i) And _dataRow <= _chartParams.CalcRows.RLastHold(i) Then
                 ' Zero means unset. A call with j = 0, made before any subgroup exists, leaves the
                 ' start still unset.
                 If _chartParams.CalcRows.rFirst(i) = 0 Then _chartParams.CalcRows.rFirst(i) = j
@@ -283,7 +283,7 @@ Partial Friend NotInheritable Class ReportBuilder13
             End If
         Next i
         For i = 1 To _chartParams.ChartRows.NumSegments
-            If _binCount >= _chartParams.ChartRows.rFirstHold(i) And _binCount <= _chartParams.ChartRows.RLastHold(i) Then
+            If _dataRow >= _chartParams.ChartRows.rFirstHold(i) And _dataRow <= _chartParams.ChartRows.RLastHold(i) Then
                 If _chartParams.ChartRows.rFirst(i) = 0 Then _chartParams.ChartRows.rFirst(i) = j
                 If j > _chartParams.ChartRows.RLast(i) Then _chartParams.ChartRows.RLast(i) = j
             End If

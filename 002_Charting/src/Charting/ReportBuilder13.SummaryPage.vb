@@ -263,7 +263,7 @@ Namespace Charting
             ReportPrinter.SetPosition(TitleBlock, 0, 0)
             ' The range value is printed as its complement in percent. For example, 0.05 prints as
             ' 95.
-            ReportPrinter.WriteCell(ResourceStrings.GetString(821799) & FormatHelpers.FormatNumber(100 * (1 - _rangeValue), ResourceStrings.GetString(804256)) & ResourceStrings.GetString(29083), 0, TitleBlock)
+            ReportPrinter.WriteCell(ResourceStrings.GetString(821799) & FormatHelpers.FormatNumber(100 * (1 - _alpha), ResourceStrings.GetString(804256)) & ResourceStrings.GetString(29083), 0, TitleBlock)
             ReportPrinter.Commit(TitleBlock)
 
             ReportPrinter.ApplyTabsToSelection(_rulers(18), TitleBlock)
@@ -277,7 +277,7 @@ Namespace Charting
             ReDim _rawParams(10)
 
             ' Cp and its lower and upper parts need both limits. The row driven by
-            ' _horizontalScale also needs both limits.
+            ' _cpm also needs both limits.
             If _chartParams.LowerSpecFlag = -1 And _chartParams.UpperSpecFlag = -1 Then
                 _rawParams(1) = FormatHelpers.FormatNumber(_chartParams.CpValues(_segmentNumber), ResourceStrings.GetString(802553))
                 _rawParams(2) = FormatHelpers.FormatNumber(_chartParams.cpLower(_segmentNumber), ResourceStrings.GetString(802553))
@@ -288,7 +288,7 @@ Namespace Charting
                 ' An unset target uses different placeholder text from a missing limit, so the
                 ' reader can tell the two cases apart.
                 If _chartParams.TargetFlag = -1 Then
-                    _rawParams(9) = FormatHelpers.FormatNumber(_horizontalScale, ResourceStrings.GetString(802553))
+                    _rawParams(9) = FormatHelpers.FormatNumber(_cpm, ResourceStrings.GetString(802553))
                 Else
                     _rawParams(9) = ResourceStrings.GetString(821895)
                 End If
@@ -301,12 +301,12 @@ Namespace Charting
                 _rawParams(9) = ResourceStrings.GetString(820968)
             End If
 
-            ' Cpk needs at least one limit. The row driven by _verticalScale follows the same
+            ' Cpk needs at least one limit. The row driven by _cpkm follows the same
             ' rule.
             If _chartParams.LowerSpecFlag = -1 Or _chartParams.UpperSpecFlag = -1 Then
                 _rawParams(4) = FormatHelpers.FormatNumber(_chartParams.Cpk(_segmentNumber), ResourceStrings.GetString(802553))
                 If _chartParams.TargetFlag = -1 Then
-                    _rawParams(10) = FormatHelpers.FormatNumber(_verticalScale, ResourceStrings.GetString(802553))
+                    _rawParams(10) = FormatHelpers.FormatNumber(_cpkm, ResourceStrings.GetString(802553))
                 Else
                     _rawParams(10) = ResourceStrings.GetString(821895)
                 End If

@@ -44,79 +44,79 @@ Namespace Charting
 
             ' Per-segment arrays are indexed from 1. Column 0 of the two-dimensional arrays holds
             ' fixed or standard values, and columns 1 to 3 hold the estimates computed here.
-            _minorTickCount = _chartParams.CalcRows.NumSegments
-            ReDim _zValues(_minorTickCount)
-            ReDim _xValues(_minorTickCount)
-            ReDim _yValues(_minorTickCount)
-            ReDim _cellCodes(_minorTickCount)
-            ReDim _vectorValues(_minorTickCount)
-            ReDim _controlFactorMatrix(_minorTickCount, 3)
-            ReDim _matrixB(_minorTickCount, 3)
-            ReDim _matrixC(_minorTickCount, 3)
-            ReDim _weights(_minorTickCount)
-            ReDim _covariance(_minorTickCount, 3)
-            ReDim _transitionMatrix(_minorTickCount, 3)
-            ReDim _designMatrix(_minorTickCount, 3)
-            ReDim _rangeValues(_minorTickCount, 3)
-            ReDim _residualGrid(_minorTickCount, 3)
-            ReDim _knotVector(_minorTickCount)
-            ReDim _xCoords(_minorTickCount)
-            ReDim _yCoords(_minorTickCount)
+            _segmentCount = _chartParams.CalcRows.NumSegments
+            ReDim _zValues(_segmentCount)
+            ReDim _xValues(_segmentCount)
+            ReDim _yValues(_segmentCount)
+            ReDim _cellCodes(_segmentCount)
+            ReDim _vectorValues(_segmentCount)
+            ReDim _controlFactorMatrix(_segmentCount, 3)
+            ReDim _matrixB(_segmentCount, 3)
+            ReDim _matrixC(_segmentCount, 3)
+            ReDim _weights(_segmentCount)
+            ReDim _covariance(_segmentCount, 3)
+            ReDim _transitionMatrix(_segmentCount, 3)
+            ReDim _designMatrix(_segmentCount, 3)
+            ReDim _rangeValues(_segmentCount, 3)
+            ReDim _residualGrid(_segmentCount, 3)
+            ReDim _knotVector(_segmentCount)
+            ReDim _xCoords(_segmentCount)
+            ReDim _yCoords(_segmentCount)
             If _passMode = 1 Then
-                ReDim _smoothedGrid(_minorTickCount, 3)
-                ReDim _pairMatrix(_minorTickCount, 3)
+                ReDim _smoothedGrid(_segmentCount, 3)
+                ReDim _pairMatrix(_segmentCount, 3)
             End If
-            ReDim _pointSizes(_minorTickCount)
-            ReDim _zCoords(_minorTickCount)
-            ReDim _meanTable(_minorTickCount, 3)
-            ReDim _quadMatrix(_minorTickCount, 3)
-            ReDim _symbolIndices(_minorTickCount)
-            ReDim _groupSizes(_minorTickCount)
+            ReDim _pointSizes(_segmentCount)
+            ReDim _zCoords(_segmentCount)
+            ReDim _meanTable(_segmentCount, 3)
+            ReDim _quadMatrix(_segmentCount, 3)
+            ReDim _symbolIndices(_segmentCount)
+            ReDim _groupSizes(_segmentCount)
             ReDim _kernelWeights(_chartParams.NumVars)
-            ReDim _sortKeys(_minorTickCount)
-            ReDim _sortOrders(_minorTickCount)
-            ReDim _chartParams.mincount(_minorTickCount)
-            ReDim _chartParams.XCenter(_minorTickCount)
-            ReDim _chartParams.XSigma(_minorTickCount)
-            ReDim _chartParams.arbar(_minorTickCount)
-            ReDim _chartParams.axbar(_minorTickCount)
-            ReDim _chartParams.brbar(_minorTickCount)
-            ReDim _chartParams.bxbar(_minorTickCount)
-            ReDim _chartParams.rcenter(_minorTickCount)
-            ReDim _chartParams.rsigma(_minorTickCount)
-            ReDim _chartParams.Mean(_minorTickCount)
-            ReDim _chartParams.Sigma(_minorTickCount)
-            ReDim _chartParams.capcount(_minorTickCount)
-            ReDim _chartParams.cl3Lower(_minorTickCount)
-            ReDim _chartParams.cl3upper(_minorTickCount)
-            ReDim _chartParams.cl4lower(_minorTickCount)
-            ReDim _chartParams.cl4upper(_minorTickCount)
-            ReDim _chartParams.PrcntUs(_minorTickCount)
-            ReDim _chartParams.PrcntLs(_minorTickCount)
-            ReDim _chartParams.bin(_minorTickCount, 7)
-            ReDim _chartParams.bincount(_minorTickCount, 7)
-            ReDim _chartParams.cpk1(_minorTickCount)
-            ReDim _chartParams.cpk2(_minorTickCount)
-            ReDim _chartParams.cpk(_minorTickCount)
-            ReDim _chartParams.CpValues(_minorTickCount)
-            ReDim _chartParams.ztarget(_minorTickCount)
-            ReDim _chartParams.zlower(_minorTickCount)
-            ReDim _chartParams.zupper(_minorTickCount)
-            ReDim _chartParams.cpLower(_minorTickCount)
-            ReDim _chartParams.cpUpper(_minorTickCount)
-            ReDim _chartParams.cpkLower(_minorTickCount)
-            ReDim _chartParams.cpkUpper(_minorTickCount)
-            ReDim _chartParams.Freq(_minorTickCount, 10)
-            ReDim _chartParams.xbarLow(_minorTickCount)
-            ReDim _chartParams.xbarUp(_minorTickCount)
-            ReDim _chartParams.sbarLow(_minorTickCount)
-            ReDim _chartParams.sbarUp(_minorTickCount)
-            ReDim _chartParams.rbarLow(_minorTickCount)
-            ReDim _chartParams.rbarUp(_minorTickCount)
-            ReDim _chartParams.Count(_minorTickCount)
-            ReDim _pointGroups(_minorTickCount)
-            ReDim _rowOrder(_minorTickCount)
-            ReDim _columnOrder(_minorTickCount)
+            ReDim _sortKeys(_segmentCount)
+            ReDim _sortOrders(_segmentCount)
+            ReDim _chartParams.mincount(_segmentCount)
+            ReDim _chartParams.XCenter(_segmentCount)
+            ReDim _chartParams.XSigma(_segmentCount)
+            ReDim _chartParams.arbar(_segmentCount)
+            ReDim _chartParams.axbar(_segmentCount)
+            ReDim _chartParams.brbar(_segmentCount)
+            ReDim _chartParams.bxbar(_segmentCount)
+            ReDim _chartParams.rcenter(_segmentCount)
+            ReDim _chartParams.rsigma(_segmentCount)
+            ReDim _chartParams.Mean(_segmentCount)
+            ReDim _chartParams.Sigma(_segmentCount)
+            ReDim _chartParams.capcount(_segmentCount)
+            ReDim _chartParams.cl3Lower(_segmentCount)
+            ReDim _chartParams.cl3upper(_segmentCount)
+            ReDim _chartParams.cl4lower(_segmentCount)
+            ReDim _chartParams.cl4upper(_segmentCount)
+            ReDim _chartParams.PrcntUs(_segmentCount)
+            ReDim _chartParams.PrcntLs(_segmentCount)
+            ReDim _chartParams.bin(_segmentCount, 7)
+            ReDim _chartParams.bincount(_segmentCount, 7)
+            ReDim _chartParams.cpk1(_segmentCount)
+            ReDim _chartParams.cpk2(_segmentCount)
+            ReDim _chartParams.cpk(_segmentCount)
+            ReDim _chartParams.CpValues(_segmentCount)
+            ReDim _chartParams.ztarget(_segmentCount)
+            ReDim _chartParams.zlower(_segmentCount)
+            ReDim _chartParams.zupper(_segmentCount)
+            ReDim _chartParams.cpLower(_segmentCount)
+            ReDim _chartParams.cpUpper(_segmentCount)
+            ReDim _chartParams.cpkLower(_segmentCount)
+            ReDim _chartParams.cpkUpper(_segmentCount)
+            ReDim _chartParams.Freq(_segmentCount, 10)
+            ReDim _chartParams.xbarLow(_segmentCount)
+            ReDim _chartParams.xbarUp(_segmentCount)
+            ReDim _chartParams.sbarLow(_segmentCount)
+            ReDim _chartParams.sbarUp(_segmentCount)
+            ReDim _chartParams.rbarLow(_segmentCount)
+            ReDim _chartParams.rbarUp(_segmentCount)
+            ReDim _chartParams.Count(_segmentCount)
+            ReDim _pointGroups(_segmentCount)
+            ReDim _rowOrder(_segmentCount)
+            ReDim _columnOrder(_segmentCount)
 
             _dataEnd = 1000
             _dropIndex = 0
@@ -132,7 +132,7 @@ Namespace Charting
             _omega = 1.7E+308
             _psi = -1.7E+308
 
-            For _segmentNumber = 1 To _minorTickCount
+            For _segmentNumber = 1 To _segmentCount
                 ' Each segment's minimum subgroup size starts at the full variable count, so any
                 ' smaller subgroup lowers it.
                 _chartParams.mincount(_segmentNumber) = _chartParams.NumVars
@@ -186,12 +186,12 @@ Namespace Charting
                         ' negative if the row lies past its end, and -1 if the row precedes every
                         ' segment. Every per-segment total below is guarded by a positive segment
                         ' number.
-                        For _fontSize = 1 To _chartParams.CalcRows.NumSegments
-                            If _chartParams.CalcRows.rFirst(_fontSize) <= rowid Then
-                                If rowid <= _chartParams.CalcRows.RLast(_fontSize) Then
-                                    _bars(_chartParams.obscount).Segment = _fontSize
+                        For _itemIndex = 1 To _chartParams.CalcRows.NumSegments
+                            If _chartParams.CalcRows.rFirst(_itemIndex) <= rowid Then
+                                If rowid <= _chartParams.CalcRows.RLast(_itemIndex) Then
+                                    _bars(_chartParams.obscount).Segment = _itemIndex
                                 Else
-                                    _bars(_chartParams.obscount).Segment = 0 - _fontSize
+                                    _bars(_chartParams.obscount).Segment = 0 - _itemIndex
                                 End If
                             End If
                         Next
@@ -203,10 +203,10 @@ Namespace Charting
                             ' In subgroup input, the label column sits right after the
                             ' SubgroupSize measurement columns and the point label one column
                             ' further on. A blank label falls back to the row number.
-                            _outputPath = CStr(_gridValues(rowid, _chartParams.SubgroupSize + 1))
+                            _rowMark = CStr(_gridValues(rowid, _chartParams.SubgroupSize + 1))
 
-                            If _outputPath > "" Then
-                                _commandNames(_chartParams.obscount) = _outputPath
+                            If _rowMark > "" Then
+                                _commandNames(_chartParams.obscount) = _rowMark
                             Else
                                 _commandNames(_chartParams.obscount) = Format(rowid, "")
                             End If
@@ -215,10 +215,10 @@ Namespace Charting
                         End If
 
                         If _chartParams.PointLabelVar > 0 Then
-                            _outputPath = CStr(_gridValues(rowid, _chartParams.SubgroupSize + 2))
+                            _rowMark = CStr(_gridValues(rowid, _chartParams.SubgroupSize + 2))
 
-                            If _outputPath > "" Then
-                                _optionNames(_chartParams.obscount) = _outputPath
+                            If _rowMark > "" Then
+                                _optionNames(_chartParams.obscount) = _rowMark
                             Else
                                 _optionNames(_chartParams.obscount) = ""
                             End If
@@ -228,19 +228,19 @@ Namespace Charting
 
                         _columnCount = 0
                         _factorD = 0
-                        _skewValue = 1.7E+308
-                        _biasValue = -1.7E+308
+                        _subgroupLow = 1.7E+308
+                        _subgroupHigh = -1.7E+308
                         ' RawData is sized for every variable, then trimmed at 221 to the count
                         ' actually present, so RawData(1 To NumRawData) holds only real values.
                         ReDim Preserve _bars(_observationIndex).RawData(_chartParams.NumVars)
 
-                        For _fontSize = 1 To _chartParams.NumVars
-                            If Not _flags(_fontSize) Then
-                                _factorA = CDbl(_pendingValues(_fontSize))
-                                _kernelWeights(_fontSize) = _factorA
+                        For _itemIndex = 1 To _chartParams.NumVars
+                            If Not _flags(_itemIndex) Then
+                                _factorA = CDbl(_pendingValues(_itemIndex))
+                                _kernelWeights(_itemIndex) = _factorA
                                 MathHelper.TrackMinMax(_factorA, _residual, _variance)
-                                MathHelper.TrackMinMax(_factorA, _skewValue, _biasValue)
-                                _factorD = _factorD + _kernelWeights(_fontSize)
+                                MathHelper.TrackMinMax(_factorA, _subgroupLow, _subgroupHigh)
+                                _factorD = _factorD + _kernelWeights(_itemIndex)
                                 _columnCount = _columnCount + 1
                                 _bars(_observationIndex).RawData(_columnCount) = _factorA
                             End If
@@ -249,7 +249,7 @@ Namespace Charting
                         _bars(_observationIndex).NumRawData = _columnCount
                         ReDim Preserve _bars(_observationIndex).RawData(_columnCount)
                         ' The range is the largest present value minus the smallest.
-                        _bars(_observationIndex).Range = _biasValue - _skewValue
+                        _bars(_observationIndex).Range = _subgroupHigh - _subgroupLow
 
                         If _segmentNumber > 0 Then
                             _chartParams.Count(_segmentNumber) += 1
@@ -301,15 +301,15 @@ Namespace Charting
 
                             _bars(_observationIndex).StandardDeviation = 0.0#
 
-                            For _fontSize = 1 To _chartParams.NumVars
+                            For _itemIndex = 1 To _chartParams.NumVars
 
-                                If Not _flags(_fontSize) Then
+                                If Not _flags(_itemIndex) Then
                                     ' Sum of squared deviations from the subgroup mean.
                                     ' _labelCount skips the first present value, so _yCoords gains
                                     ' n-1 per subgroup, its degrees of freedom. For values 2, 4
                                     ' and 6 the mean is 4, the squared deviations total 8, and 2
                                     ' is added to _yCoords.
-                                    _lambda = _kernelWeights(_fontSize) - _factorD
+                                    _lambda = _kernelWeights(_itemIndex) - _factorD
                                     _lambda *= _lambda
                                     _bars(_observationIndex).SSTotal += _lambda
 
@@ -363,15 +363,15 @@ Namespace Charting
                 ReDim _optionNames(_chartParams.Last)
                 ' Record input reads rows First to Last, keeping only rows that pass TryAdvance
                 ' and RowInUse.
-                For _binCount = _chartParams.First To _chartParams.Last
-                    If (_binCount Mod 1000 = 0) Then
+                For _dataRow = _chartParams.First To _chartParams.Last
+                    If (_dataRow Mod 1000 = 0) Then
                         AppHelpers.Tick()
-                        RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & _binCount)
+                        RichTextHelper.AppendNote(_panel.RichTextBox_Notes, StringTable2.GetText(268331) & _dataRow)
                     End If
-                    If ConditionChecker.TryAdvance(_binCount) Then
-                        _isRowIncluded = ControlChartHelpers.RowInUse(_binCount, _chartParams)
+                    If ConditionChecker.TryAdvance(_dataRow) Then
+                        _isRowIncluded = ControlChartHelpers.RowInUse(_dataRow, _chartParams)
                         If _isRowIncluded Then
-                            ExportHelpers.ApplyRowValues(_binCount, _focusIndex, _valueItems, _pendingValues, _tableIndex)
+                            ExportHelpers.ApplyRowValues(_dataRow, _focusIndex, _valueItems, _pendingValues, _tableIndex)
                             If _tableIndex <> 0 Then
                                 If _chartParams.LabelVar > 0 Then
                                     If _valueItems(_focusIndex).IsMissing Then _tableIndex = _tableIndex - 1
@@ -386,14 +386,14 @@ Namespace Charting
                                 _chartParams.obscount = _chartParams.obscount + 1
 
                                 _observationIndex = _chartParams.obscount
-                                _bars(_chartParams.obscount).Row = _binCount
+                                _bars(_chartParams.obscount).Row = _dataRow
                                 _bars(_chartParams.obscount).Segment = -1
-                                For _fontSize = 1 To _chartParams.CalcRows.NumSegments
-                                    If _chartParams.CalcRows.rFirst(_fontSize) <= _binCount Then
-                                        If _binCount <= _chartParams.CalcRows.RLast(_fontSize) Then
-                                            _bars(_chartParams.obscount).Segment = _fontSize
+                                For _itemIndex = 1 To _chartParams.CalcRows.NumSegments
+                                    If _chartParams.CalcRows.rFirst(_itemIndex) <= _dataRow Then
+                                        If _dataRow <= _chartParams.CalcRows.RLast(_itemIndex) Then
+                                            _bars(_chartParams.obscount).Segment = _itemIndex
                                         Else
-                                            _bars(_chartParams.obscount).Segment = 0 - _fontSize
+                                            _bars(_chartParams.obscount).Segment = 0 - _itemIndex
                                         End If
                                     End If
                                 Next
@@ -404,22 +404,22 @@ Namespace Charting
                                 If _chartParams.LabelVar > 0 Then
                                     ' Labels here are read from the row's own values at LabelVar
                                     ' and PointLabelVar.
-                                    _outputPath = CStr(_pendingValues(_chartParams.LabelVar))
+                                    _rowMark = CStr(_pendingValues(_chartParams.LabelVar))
 
-                                    If _outputPath > "" Then
-                                        _commandNames(_chartParams.obscount) = _outputPath
+                                    If _rowMark > "" Then
+                                        _commandNames(_chartParams.obscount) = _rowMark
                                     Else
-                                        _commandNames(_chartParams.obscount) = Format(_binCount, "")
+                                        _commandNames(_chartParams.obscount) = Format(_dataRow, "")
                                     End If
                                 Else
-                                    _commandNames(_chartParams.obscount) = Format(_binCount, "")
+                                    _commandNames(_chartParams.obscount) = Format(_dataRow, "")
                                 End If
 
                                 If _chartParams.PointLabelVar > 0 Then
-                                    _outputPath = CStr(_pendingValues(_chartParams.PointLabelVar))
+                                    _rowMark = CStr(_pendingValues(_chartParams.PointLabelVar))
 
-                                    If _outputPath > "" Then
-                                        _optionNames(_chartParams.obscount) = _outputPath
+                                    If _rowMark > "" Then
+                                        _optionNames(_chartParams.obscount) = _rowMark
                                     Else
                                         _optionNames(_chartParams.obscount) = ""
                                     End If
@@ -429,26 +429,26 @@ Namespace Charting
 
                                 _columnCount = 0
                                 _factorD = 0
-                                _skewValue = 1.7E+308
-                                _biasValue = -1.7E+308
+                                _subgroupLow = 1.7E+308
+                                _subgroupHigh = -1.7E+308
                                 ReDim Preserve _bars(_observationIndex).RawData(_chartParams.NumVars)
 
-                                For _fontSize = 1 To _chartParams.NumVars
-                                    If Not _valueItems(_fontSize).IsMissing Then
+                                For _itemIndex = 1 To _chartParams.NumVars
+                                    If Not _valueItems(_itemIndex).IsMissing Then
                                         ' Values are read through VarNo, so a variable's position
                                         ' need not match its column.
-                                        _factorA = CDbl(_pendingValues(_valueItems(_fontSize).VarNo))
-                                        _kernelWeights(_fontSize) = _factorA
+                                        _factorA = CDbl(_pendingValues(_valueItems(_itemIndex).VarNo))
+                                        _kernelWeights(_itemIndex) = _factorA
                                         MathHelper.TrackMinMax(_factorA, _residual, _variance)
-                                        MathHelper.TrackMinMax(_factorA, _skewValue, _biasValue)
-                                        _factorD = _factorD + _kernelWeights(_fontSize)
+                                        MathHelper.TrackMinMax(_factorA, _subgroupLow, _subgroupHigh)
+                                        _factorD = _factorD + _kernelWeights(_itemIndex)
                                         _columnCount = _columnCount + 1
                                         _bars(_observationIndex).RawData(_columnCount) = _factorA
                                     End If
                                 Next
                                 _bars(_observationIndex).NumRawData = _columnCount
                                 ReDim Preserve _bars(_observationIndex).RawData(_columnCount)
-                                _bars(_observationIndex).Range = _biasValue - _skewValue
+                                _bars(_observationIndex).Range = _subgroupHigh - _subgroupLow
 
                                 If _segmentNumber > 0 Then
                                     _chartParams.Count(_segmentNumber) += 1
@@ -496,10 +496,10 @@ Namespace Charting
 
                                     _bars(_observationIndex).StandardDeviation = 0.0#
 
-                                    For _fontSize = 1 To _chartParams.NumVars
+                                    For _itemIndex = 1 To _chartParams.NumVars
 
-                                        If Not _valueItems(_fontSize).IsMissing Then
-                                            _lambda = _kernelWeights(_fontSize) - _factorD
+                                        If Not _valueItems(_itemIndex).IsMissing Then
+                                            _lambda = _kernelWeights(_itemIndex) - _factorD
                                             _lambda *= _lambda
                                             _bars(_observationIndex).SSTotal += _lambda
 
@@ -552,7 +552,7 @@ Namespace Charting
             ' or UBound.
             ReDim Preserve _bars(_chartParams.obscount)
 
-            For _segmentNumber = 1 To _minorTickCount
+            For _segmentNumber = 1 To _segmentCount
 
                 ' d2, d3 and c4 depend only on the largest subgroup size seen in any segment. A
                 ' largest size of 1 uses n = 2, the span of a moving range. The result is the same
@@ -737,16 +737,16 @@ Namespace Charting
                 _smoothedGrid(_segmentNumber, 3) = _transitionMatrix(_segmentNumber, 3) / _yOffset
                 _smoothedGrid(_segmentNumber, 1) = _transitionMatrix(_segmentNumber, 1)
 
-                For _fontSize = 1 To 3
-                    _rangeValues(_segmentNumber, _fontSize) = _smoothedGrid(_segmentNumber, _fontSize)
-                    _covariance(_segmentNumber, _fontSize) = _transitionMatrix(_segmentNumber, _fontSize)
-                    _meanTable(_segmentNumber, _fontSize) = _pairMatrix(_segmentNumber, _fontSize)
-                    _controlFactorMatrix(_segmentNumber, _fontSize) = _matrixB(_segmentNumber, _fontSize)
+                For _itemIndex = 1 To 3
+                    _rangeValues(_segmentNumber, _itemIndex) = _smoothedGrid(_segmentNumber, _itemIndex)
+                    _covariance(_segmentNumber, _itemIndex) = _transitionMatrix(_segmentNumber, _itemIndex)
+                    _meanTable(_segmentNumber, _itemIndex) = _pairMatrix(_segmentNumber, _itemIndex)
+                    _controlFactorMatrix(_segmentNumber, _itemIndex) = _matrixB(_segmentNumber, _itemIndex)
                 Next
             Next
 
             If _passMode = 1 Then
-                For _segmentNumber = 1 To _minorTickCount
+                For _segmentNumber = 1 To _segmentCount
                     ' The selected sigma column replaces column 0. The center uses the grand mean
                     ' unless a fixed mean is set.
                     _smoothedGrid(_segmentNumber, 0) = _rangeValues(_segmentNumber, _limitMode)
@@ -759,7 +759,7 @@ Namespace Charting
             End If
 
             If _passMode = 2 Then
-                If _minorTickCount > 1 Then
+                If _segmentCount > 1 Then
                     oldcalcrow = 1
                     For obsno = 1 To _chartParams.obscount
                         ' When the segment changes, the index of the last observation in the

@@ -25,11 +25,11 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _sampleCount As Integer
     Private _gridSpacing As Double
     Private _labelCount As Integer
-    Private _lowerLimit As Double
-    Private _upperLimit As Double
+    Private _chiSquareLow As Double
+    Private _chiSquareHigh As Double
     Private _meanValue As Double
     Private _balance As Double
-    Private _rangeValue As Double
+    Private _alpha As Double
     ''' <summary>
     ''' Array fields are Nothing until a ReDim, so UBound on one before it is dimensioned throws.
     ''' Code that may run before the data is loaded has to test for Nothing first.
@@ -39,15 +39,15 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _columnCount As Integer
 
     Private _leftMargin As Double
-    Private _rightMargin As Double
-    Private _topMargin As Double
-    Private _bottomMargin As Double
+    Private _cpkMargin As Double
+    Private _normalQuantile As Double
+    Private _cpDf As Double
     ''' <summary>
     ''' String fields start as Nothing rather than as an empty string. String.IsNullOrEmpty treats
     ''' both the same, but a plain = "" test on Nothing is true in Visual Basic while .Length
     ''' throws.
     ''' </summary>
-    Private _outputPath As String
+    Private _rowMark As String
     Private _remainder As Double
     Private _thresholdValue As Double
     Private _baselineValue As Double
@@ -89,7 +89,7 @@ Partial Friend NotInheritable Class ReportBuilder13
     ''' </summary>
     Private _panel As BRAVATRO.PanelFrm
     Private TitleBlock As PlotData.HeType
-    Private _fontSize As Integer
+    Private _itemIndex As Integer
     Private _lineWidth As Integer
     Private _markerSize As Integer
     Private _decimalPlaces As Integer
@@ -180,7 +180,7 @@ Partial Friend NotInheritable Class ReportBuilder13
 
     Private _scaleTable() As Double
     Private _bufferIndex As Integer
-    Private _minorTickCount As Integer
+    Private _segmentCount As Integer
     Private _labelStep As Integer
     Private _labelOffset As Integer
     Private _columnWidth As Integer
@@ -261,7 +261,7 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _correlation As Double
     Private _degreesOfFreedom As Integer
     Private _chiSquare As Double
-    Private _binCount As Integer
+    Private _dataRow As Integer
     Private _segmentLabel As String
     Private _chartLabel As String
     Private _zScore As Double
@@ -353,15 +353,15 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _cursorIndex As Integer
     Private _errorBound As Double
     Private _confidence As Double
-    Private _biasValue As Double
-    Private _skewValue As Double
+    Private _subgroupHigh As Double
+    Private _subgroupLow As Double
     Private _pendingValues() As Object
     Private _histogram() As Double
     Private _kernelWeights() As Double
     Private _formulaNames() As String
     Private _unitNames() As String
     Private _sourceName As String
-    Private _kurtosisValue As Double
+    Private _observedValue As Double
     Private _argumentValues() As Object
     Private _minValue As Double
     Private _maxValue As Double
@@ -383,8 +383,8 @@ Partial Friend NotInheritable Class ReportBuilder13
     Private _errorText As String
     Private _sortKeys() As Integer
     Private _sortOrders() As Integer
-    Private _horizontalScale As Double
-    Private _verticalScale As Double
+    Private _cpm As Double
+    Private _cpkm As Double
     Private _scaleX2 As Double
     Private _scaleY2 As Double
     Private _shearValue As Double
