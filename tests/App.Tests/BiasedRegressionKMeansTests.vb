@@ -55,7 +55,7 @@ Public Class BiasedRegressionKMeansTests
         SetField(pcr, "_loadings", loadings)
         SetField(pcr, "_norms", New Double() {0, 1})
         SetField(pcr, "_values", New Double() {0, 2, 2})
-        SetField(pcr, "_scaleFactors", New Double() {0, 2, 2})
+        SetField(pcr, "_means", New Double() {0, 2, 2})
         SetField(pcr, "_observationCount", 3)
         SetField(pcr, "_labels2", New String(60) {})
         RunStep(pcr, "ComputeStatistics")

@@ -5,20 +5,20 @@ Partial Friend NotInheritable Class ReportBuilder15
         _headerNote = ""
         MatrixPrinter.ComputeBlockPosition(_variable, (_variable), _pass, _group)
         ReDim _covarianceMatrix(_pass, _group)
-        ReDim _scaleFactors(_variable)
+        ReDim _means(_variable)
         ReDim _groups(_variable)
-        ReDim _lowerBounds(_variable)
-        ReDim _roots(_variable)
+        ReDim _minValues(_variable)
+        ReDim _maxValues(_variable)
         _observationCount = 0
-        _limit = 0
+        _totalWeight = 0
         ReDim _outcomes(_pivot)
         ReDim _indices(_bottom)
         _code = 0
         _kind = 0
         For _loopIndex = 1 To _variable
             ' These extremes act as sentinels, so the first real value always replaces them.
-            _lowerBounds(_loopIndex) = 1.7E+308
-            _roots(_loopIndex) = -1.7E+308
+            _minValues(_loopIndex) = 1.7E+308
+            _maxValues(_loopIndex) = -1.7E+308
         Next _loopIndex
         For _flag = 1 To _bottom
 
@@ -33,39 +33,39 @@ Partial Friend NotInheritable Class ReportBuilder15
                 ExportHelpers.ApplyRowValues(_flag, _increment, _valueRows, _outcomes, _mode)
                 If _mode = 0 Then
                     _kind = _code
-                    ' The weight comes from the column at _cursor when one is set. Otherwise each
+                    ' The weight comes from the column at _weightColumn when one is set. Otherwise each
                     ' row counts as 1.
-                    If _cursor > 0 Then
-                        _momentum = _outcomes(_cursor)
+                    If _weightColumn > 0 Then
+                        _rowWeight = _outcomes(_weightColumn)
                     Else
-                        _momentum = 1
+                        _rowWeight = 1
                     End If
                     _observationCount = _observationCount + 1
-                    _limit = _limit + _momentum
+                    _totalWeight = _totalWeight + _rowWeight
                     For _loopIndex = 1 To _variable
                         _currentValue = _outcomes(_factors(_loopIndex).Var.VarNo)
-                        If _currentValue < _lowerBounds(_loopIndex) Then _lowerBounds(_loopIndex) = _currentValue
-                        If _currentValue > _roots(_loopIndex) Then _roots(_loopIndex) = _currentValue
+                        If _currentValue < _minValues(_loopIndex) Then _minValues(_loopIndex) = _currentValue
+                        If _currentValue > _maxValues(_loopIndex) Then _maxValues(_loopIndex) = _currentValue
                         If _observationCount > 1 Then
                             ' Weighted one-pass update: with weights 1, values 2 then 4 give W=2,
                             ' factor=1, coefficient=1, and the cell gains 1*(4-2)=2, the sum of
                             ' squared deviations about the mean 3.
-                            _factor = _momentum * (_currentValue - _scaleFactors(_loopIndex)) / _limit
-                            _coefficient = (_limit - _momentum) * _factor
+                            _factor = _rowWeight * (_currentValue - _means(_loopIndex)) / _totalWeight
+                            _coefficient = (_totalWeight - _rowWeight) * _factor
                             For _section = _loopIndex To _variable
                                 MatrixPrinter.ComputeBlockPosition(_section, _loopIndex, _depth, _height)
-                                _covarianceMatrix(_depth, _height) = _covarianceMatrix(_depth, _height) + _coefficient * (_outcomes(_factors(_section).Var.VarNo) - _scaleFactors(_section))
+                                _covarianceMatrix(_depth, _height) = _covarianceMatrix(_depth, _height) + _coefficient * (_outcomes(_factors(_section).Var.VarNo) - _means(_section))
                             Next _section
                         Else
                             ' On the first observation the running mean starts at zero and the
                             ' total weight equals this row's weight, so the mean becomes the value
                             ' itself.
-                            _factor = _momentum * (_currentValue - _scaleFactors(_loopIndex)) / _limit
+                            _factor = _rowWeight * (_currentValue - _means(_loopIndex)) / _totalWeight
                         End If
                         ' The means are updated only after the inner loop, so every cross product
                         ' above uses the means from before this row. Moving this line earlier
                         ' would skew the matrix.
-                        _scaleFactors(_loopIndex) = _scaleFactors(_loopIndex) + _factor
+                        _means(_loopIndex) = _means(_loopIndex) + _factor
                     Next _loopIndex
                 Else
                     _level = 0
@@ -83,7 +83,7 @@ Partial Friend NotInheritable Class ReportBuilder15
         _step = _observationCount
         ' With no observations or a zero total weight, _bound stays 0 and only the header message
         ' is set.
-        If (_step > 0) And (_limit > 0) Then
+        If (_step > 0) And (_totalWeight > 0) Then
             _bound = -1
             _code = _kind
             ReDim Preserve _indices(_code)

@@ -23,14 +23,14 @@ Partial Friend NotInheritable Class ReportBuilder15
         0, _labels2(28), 0, _elementKind)
         ReportPrinter.SetPosition(_elementKind, 0, 0)
         'calculate
-        _total = _scaleFactors(_column) * _scaleFactors(_column) * _limit
+        _total = _means(_column) * _means(_column) * _totalWeight
         ReportPrinter.WriteCell(_labels2(32), 0, 1, _alignment, _total, _alignment, _total, _alignment, _elementKind)
         ' The explained sum of squares is the total sum times R-squared, and the residual is what
         ' remains. With a total of 200 and R-squared 0.75, that gives 150 explained and 50
         ' residual.
         _explainedSum = _values(_column) * _clusters(_current).RSquared
         _residual = _values(_column) - _explainedSum
-        _minValue = _dataCount
+        _explainedDf = _dataCount
         ' Residual degrees of freedom is observations minus the value of _column. Zero is not
         ' caught here and reaches the Else branch, where Double division gives Infinity or NaN.
         _degreesOfFreedom = _observationCount - _column
@@ -40,8 +40,8 @@ Partial Friend NotInheritable Class ReportBuilder15
             _degreesOfFreedom = -1.7E+308
             _variance = -1.7E+308
             _sigma = -1.7E+308
-            _bias = -1.7E+308
-            _intercept = -1.7E+308
+            _fRatio = -1.7E+308
+            _pValue = -1.7E+308
             _slope = -1.7E+308
         Else
             ' This is the residual mean square. With 50 over 10 degrees of freedom it is 5.
@@ -50,24 +50,24 @@ Partial Friend NotInheritable Class ReportBuilder15
             _sigma = Math.Sqrt(Abs(_variance))
             ' This is the explained mean square over _dataCount degrees of freedom, then the
             ' F-ratio against the residual mean square. With 150 / 3 = 50, F = 50 / 5 = 10.
-            _ratioB = _explainedSum / _minValue
-            _bias = _ratioB / _variance
+            _explainedMeanSquare = _explainedSum / _explainedDf
+            _fRatio = _explainedMeanSquare / _variance
             ' The probability cell shows one minus the FProbability result for F and both degrees
             ' of freedom.
-            _intercept = 1 - MathHelper2.FProbability(_bias, _minValue, _degreesOfFreedom)
+            _pValue = 1 - MathHelper2.FProbability(_fRatio, _explainedDf, _degreesOfFreedom)
             ' The tolerance check keeps a near-zero scale factor out of the divisor and writes 0
             ' instead. With a root mean square error of 2.236 and a factor of 10, the ratio is
             ' 0.2236.
-            If Abs(_scaleFactors(_column)) > ReportSettings.Tolerance Then
-                _slope = Math.Sqrt(Abs(_variance)) / _scaleFactors(_column)
+            If Abs(_means(_column)) > ReportSettings.Tolerance Then
+                _slope = Math.Sqrt(Abs(_variance)) / _means(_column)
             Else
                 _slope = 0
             End If
         End If
         'write
-        ReportPrinter.WriteCell(_labels2(19), 0, _dataCount, _alignment, _explainedSum, _alignment, _ratioB, _alignment, _
-        FormatHelpers.FormatNumber(_bias, StringTable2.GetText(804723)), _alignment, _
-        FormatHelpers.FormatNumber(_intercept, StringTable2.GetText(802534)), _alignment, _elementKind)
+        ReportPrinter.WriteCell(_labels2(19), 0, _dataCount, _alignment, _explainedSum, _alignment, _explainedMeanSquare, _alignment, _
+        FormatHelpers.FormatNumber(_fRatio, StringTable2.GetText(804723)), _alignment, _
+        FormatHelpers.FormatNumber(_pValue, StringTable2.GetText(802534)), _alignment, _elementKind)
         ReportPrinter.WriteCell(_labels2(24), 0, _degreesOfFreedom, _alignment, _residual, _alignment, _variance, _alignment, _elementKind)
         ' The total row uses n - 1 degrees of freedom, so a single observation divides by zero
         ' here.
@@ -75,7 +75,7 @@ Partial Friend NotInheritable Class ReportBuilder15
         (_observationCount - 1), _alignment, _elementKind)
         ReportPrinter.Commit(_elementKind)
         ReportPrinter.ApplyTabsToSelection(_rulers(5), _elementKind)
-        ReportPrinter.WriteCell(_labels2(39), 0, _scaleFactors(_column), _alignment, _elementKind)
+        ReportPrinter.WriteCell(_labels2(39), 0, _means(_column), _alignment, _elementKind)
         ReportPrinter.WriteCell(_labels2(38), 0, _sigma, _alignment, _elementKind)
         ReportPrinter.WriteCell(_labels2(30), 0, FormatHelpers.FormatNumber(_clusters(_current).RSquared, _formats(3)), _alignment, _elementKind)
         ReportPrinter.WriteCell(_labels2(40), 0, _slope, _alignment, _elementKind)
@@ -112,8 +112,8 @@ Partial Friend NotInheritable Class ReportBuilder15
             If _covarianceMatrix(_rowCursor, _columnIndex) > 0 And _observationCount > 1 Then
                 _mean = Math.Sqrt(_covarianceMatrix(_rowCursor, _columnIndex) / (_observationCount - 1))
             End If
-            ReportPrinter.WriteCell(_rowLabels(_loopIndex), 0, _observationCount, _alignment, _scaleFactors(_loopIndex), _alignment, _
-            _mean, _alignment, _lowerBounds(_loopIndex), _alignment, _roots(_loopIndex), _alignment, _elementKind)
+            ReportPrinter.WriteCell(_rowLabels(_loopIndex), 0, _observationCount, _alignment, _means(_loopIndex), _alignment, _
+            _mean, _alignment, _minValues(_loopIndex), _alignment, _maxValues(_loopIndex), _alignment, _elementKind)
         Next _loopIndex
         ReportPrinter.Commit(_elementKind)
     End Sub

@@ -23,14 +23,14 @@ Namespace Charting
         Private _rowIndex As Integer
         Private _mean As Double
         Private _description As String
-        Private _ratioB As Double
+        Private _explainedMeanSquare As Double
         Private _slope As Double
-        Private _intercept As Double
-        Private _bias As Double
+        Private _pValue As Double
+        Private _fRatio As Double
         Private _sigma As Double
         Private _variance As Double
         Private _degreesOfFreedom As Double
-        Private _minValue As Double
+        Private _explainedDf As Double
         Private _currentValue As Double
         Private _residual As Double
         Private _explainedSum As Double
@@ -49,7 +49,7 @@ Namespace Charting
         Private _flag As Integer
         Private _kind As Integer
         Private _code As Integer
-        Private _limit As Double
+        Private _totalWeight As Double
         Private _group As Integer
         Private _pass As Integer
         Private _headerNote As String
@@ -126,8 +126,8 @@ Namespace Charting
         Private _anchor As Integer
         Private _origin As Integer
         Private _pivot As Integer
-        Private _momentum As Double
-        Private _cursor As Integer
+        Private _rowWeight As Double
+        Private _weightColumn As Integer
         Private _increment As Integer
         Private _axis As Integer
         Private _column As Integer
@@ -165,7 +165,7 @@ Namespace Charting
         Private _permutation() As Integer
         Private _outcomes() As Object
         Private _covarianceMatrix(,) As Double
-        Private _scaleFactors() As Double
+        Private _means() As Double
         Private _clusters() As StatTypes.ChartSeries
         Private _dataMatrix(,) As Double
         Private _norms() As Double
@@ -192,8 +192,8 @@ Namespace Charting
         Private _indexes() As Integer
         Private _keys() As String
         Private _lambdas() As Double
-        Private _lowerBounds() As Double
-        Private _roots() As Double
+        Private _minValues() As Double
+        Private _maxValues() As Double
         Private _codes() As String
         Private _variableNames() As String
         Private _covariance(,) As Double
@@ -298,14 +298,14 @@ Namespace Charting
             _clusters(_current).ResidualStdDev = Math.Sqrt(Math.Abs(_values(_column) * (1 - _clusters(_current).RSquared) / (_observationCount - _column)))
             ReDim _clusters(_current).Coefficients(_dataCount)
             ReDim _clusters(_current).StdErrors(_dataCount)
-            _clusters(_current).Coefficients(0) = _scaleFactors(_column)
+            _clusters(_current).Coefficients(0) = _means(_column)
             For _loopIndex = 1 To _dataCount
                 ' Raw slope = StandardizedBetas(i) · sqrt(_values(_column) / _values(i)). For
                 ' example, 0.5 with 400 and 25 gives 0.5 · 4 = 2.
                 _clusters(_current).Coefficients(_loopIndex) = _clusters(_current).StandardizedBetas(_loopIndex) * Math.Sqrt(Math.Abs(_values(_column) / _values(_loopIndex)))
-                ' The intercept ends as _scaleFactors(_column) − Σ Coefficients(i) ·
-                ' _scaleFactors(i).
-                _clusters(_current).Coefficients(0) = _clusters(_current).Coefficients(0) - _clusters(_current).Coefficients(_loopIndex) * _scaleFactors(_loopIndex)
+                ' The intercept ends as _means(_column) − Σ Coefficients(i) ·
+                ' _means(i).
+                _clusters(_current).Coefficients(0) = _clusters(_current).Coefficients(0) - _clusters(_current).Coefficients(_loopIndex) * _means(_loopIndex)
                 ' Standard error = sqrt(VarianceFactors(i) / _values(i)) · ResidualStdDev.
                 _clusters(_current).StdErrors(_loopIndex) = Math.Sqrt(_clusters(_current).VarianceFactors(_loopIndex) / _values(_loopIndex)) * _clusters(_current).ResidualStdDev
             Next
